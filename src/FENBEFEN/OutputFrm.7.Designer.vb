@@ -1,0 +1,71 @@
+Namespace FENBEFEN
+Partial Public NotInheritable Class OutputFrm
+    Inherits System.Windows.Forms.Form
+
+    Public WithEvents P_153_LinReg_2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_056_CorrMat_1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p303PtBiserialCorr9 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator109 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents p302BoxCoxLinReg1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator35 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_044_CanCorr_2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p049ItemAn1d As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator34 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents p307BlandAltman81 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p121LinsCCC As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator103 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents p398CircCorr1a As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Analysis_CurveFitting As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_177_CurveFitGen_1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p394FracPolyReg As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p306MicMent1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_017_CurveFitRPF As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_018_CurveFitRPS As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_020_CurveFitSF As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator110 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_356_RefInt As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator12 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_015_NonLinReg_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_013_CurveFitRPFM As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_014_CurveFitRPSM As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator13 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_011_FunctionPlot_2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_019_ScatPlotMatCF_1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separator4 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents Menu_Analysis_DescriptiveStats As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_024_DescStat_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_393_DescTables_1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p397DSSL2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator14 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents p424ClustMeans3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator158 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_164_CrossTab_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_166_FreqTables_1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripMenuItem68 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents p300BoxCox1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_023_DataScreening_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_287_DataSim_2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripMenuItem29 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents p311OutlierTest As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p331NormalityTests As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator64 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents AucItem As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_261_Circular_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents ToleranceIntervalItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator69 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_165_DescTables_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Analysis_DOE As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_304_RandLists As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator32 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents DoeBibliographyItem As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_029_DOEFF As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_099_DOELS As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_030_DOERS As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_031_DOESD As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_032_DOET As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Doe2LevelItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator15 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_086_DOEDG As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripMenuItem13 As System.Windows.Forms.ToolStripSeparator
+End Class
+End Namespace

@@ -1,0 +1,62 @@
+Namespace FENBEFEN
+Partial Public NotInheritable Class OutputFrm
+    Inherits System.Windows.Forms.Form
+
+    Public WithEvents P_105_DOEDO As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripMenuItem14 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents Doe2Ld2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_028_RSReg_1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuAnalysisDiagnosticTests As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p172BinDiagSingle1a As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p175BinDiagClus1a As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p173BinDiag2Sam1a As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p174BinDiagPair1a As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator118 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents p377ROCOne1b As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator113 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents p379TwoROCPaired1b As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p378TwoROCIndGrp1b As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator114 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents p182ROC1c As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuAnalysisDistFit As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p101BetaFit1c As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p102DistFit1f As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p100GammaFit1d As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator101 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents p311GrubbsTest1a As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p331NormTest As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator115 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents ToolStripMenuItem92 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p340PPNorm As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p341PPWei As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator46 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents p345PPCS As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p343PPEx As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p344PPGam As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p346PPHalfNorm As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p347PPLN As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p342PPUni As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator116 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents p348PPComp As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator92 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents Menu_Analysis_Forecasting As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_034_ARIMA_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_036_AutoARMA_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_043_TSARMA_1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripMenuItem17 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_035_AutoCorr_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_037_CrossCorr_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_042_TSSA_1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripMenuItem18 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_038_TSDecomp_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_039_TSESH_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_040_TSEST_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_041_TSESTS_1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator45 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents p318PReg As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripMenuItem65 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents p334RunsAnalysis1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuAnalysisItemAnalysis As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p049ItemAn1b As System.Windows.Forms.ToolStripMenuItem
+End Class
+End Namespace

@@ -1,0 +1,64 @@
+Namespace FENBEFEN
+Partial Public NotInheritable Class OutputFrm
+    Inherits System.Windows.Forms.Form
+
+    Public WithEvents P_003_LogLin_2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_070_MHTest_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Analysis_QC As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p321XbarRChart2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p322XbarSChart2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p323XbarChart2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator58 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents p324RChart2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p325SChart2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator59 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents p326CUSUMChart2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p328EWMAChart2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p327MoveAveChart2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator60 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents p329IndMoveRangeChart2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_187_LevJenChart2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator61 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents p352PChart2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p353NPChart2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p354CChart2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p355UChart2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator62 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents p334RunsAnalysis2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p330Capability2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p333LagPlot4 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_063_ParetoCharts2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_085_RRStudy As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents ToleranceIntervalMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator98 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents p375AccSamp1a As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p376AccptSamOCC1a As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator99 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents menuAnalysisRefIntervals As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p399RefInt1a As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p356RefIntOneX1a As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator108 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents p396PassBabMedReg As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator104 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents p186TolInt1d As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Analysis_Regression As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Analysis_Regression_Linear As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_153_LinReg1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p302BoxCoxLReg1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p396PasBabReg21 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Analysis_Regression_Multiple As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_157_MultReg1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p382BasMultReg1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator75 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_098_PrinCompR1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_263_NonDetReg1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_028_RSReg1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents RidgeRegressionMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p158RobReg1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator76 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents p373MultRegApp1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p286MultRegSC1c As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator154 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents p430ANCOVA2G2 As System.Windows.Forms.ToolStripMenuItem
+End Class
+End Namespace

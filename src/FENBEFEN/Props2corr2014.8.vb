@@ -1,0 +1,111 @@
+Option Strict Off
+Option Explicit On
+
+Namespace FENBEFEN
+Partial Public NotInheritable Class Props2corr2014
+
+#Region " Declarations "
+
+    'Storage for Tables
+
+#End Region
+
+#Region " Beginning of Processing "
+
+    Private Sub LoadReport()
+
+        ' When this option is zero, the stored title choices are ignored and every title flag is
+        ' cleared.
+        If _dataRows(422).ParagraphValues(0) = 0 Then
+            'No titles
+            _calcState.HasTitles = 0
+            _calcState.Title1 = 0
+            _calcState.Title2 = 0
+            _calcState.Title3 = 0
+            _calcState.Title4 = 0
+        Else
+            _calcState.Title1 = CType(_dataRows(425).ParagraphValues(0), Integer)
+            _calcState.Title2 = CType(_dataRows(427).ParagraphValues(0), Integer)
+            _calcState.Title3 = CType(_dataRows(428).ParagraphValues(0), Integer)
+            _calcState.Title4 = CType(_dataRows(429).ParagraphValues(0), Integer)
+
+            ' Any nonzero sum counts as having titles and is stored as 1. For example, flags 1, 0,
+            ' 1, 0 sum to 2 and become 1.
+            _calcState.HasTitles = _calcState.Title1 + _calcState.Title2 + _calcState.Title3 + _calcState.Title4
+
+            'If any titles (whether blank or not) then this = 1.
+            If _calcState.HasTitles <> 0 Then _calcState.HasTitles = 1
+        End If
+
+        If _dataRows(430).ParagraphValues(0) = 0 Then
+            'No summary
+            _calcState.SummaryTotal = 0
+            _calcState.Summary1 = 0
+            _calcState.Summary2 = 0
+            _calcState.Summary3 = 0
+            _calcState.Summary4 = 0
+        Else
+            _calcState.Summary1 = CType(_dataRows(433).ParagraphValues(0), Integer)
+            _calcState.Summary2 = CType(_dataRows(439).ParagraphValues(0), Integer)
+            _calcState.Summary3 = CType(_dataRows(440).ParagraphValues(0), Integer)
+            _calcState.Summary4 = CType(_dataRows(441).ParagraphValues(0), Integer)
+
+            ' Unlike HasTitles, this keeps the raw sum. For example, 1, 0, 1, 1 gives 3.
+            _calcState.SummaryTotal = _calcState.Summary1 + _calcState.Summary2 + _calcState.Summary3 + _calcState.Summary4
+        End If
+
+        'Place titles
+        FillReportFields()
+
+        _calcState.LineCount = 0
+        _calcState.SectionFlag = 0
+        _calcState.CumulativeLines = CType(_dataRows(220).ParagraphValues(0), Integer) 'Cumulative
+
+        'Start writing results
+        _crossTab.ErrorFlag = 0
+        ' On an error flag the routine exits before sorting, page breaks, title or layout, so
+        ' nothing is laid out. The correlation runs only if the statistics succeeded.
+        ComputeStatistics()
+        'Check for error flag set in the statistics
+        If _crossTab.ErrorFlag <> 0 Then Exit Sub
+        ComputeCorrelation()
+        'Check for error flag set in the correlation
+        If _crossTab.ErrorFlag <> 0 Then Exit Sub
+
+        ' Sorting follows both calculations so it sees their complete results.
+        Reporting.RecordSorter.Sort(_cellRow)
+
+        Reporting.ReportSettings.PageLayout.PageBreakFlag = -1
+        ' A break is inserted only when earlier pages exist.
+        If Reporting.ReportSettings.PageLayout.PageCount > 0 Then
+            Reporting.ReportPrinter.InsertPageBreakIfNeeded(_document)
+        End If
+
+        ' Any other code leaves the page title unchanged.
+        Select Case _titleCode
+            Case 339
+                'Save page title
+                _document.Ptt.Title = Reporting.StringTable.GetString(881198)
+            Case 351
+                'Save page title
+                _document.Ptt.Title = Reporting.StringTable.GetString(1194089)
+            Case 349
+                'Save page title
+                _document.Ptt.Title = Reporting.StringTable.GetString(1194204)
+            Case 350
+                'Save page title
+                _document.Ptt.Title = Reporting.StringTable.GetString(1194309)
+        End Select
+
+        BuildLayout2()
+        _calcState.ResetFlag = 0
+        InitializeRulers()
+        InitializeDefaults()
+        ApplyFlaggedPages()
+
+    End Sub
+
+#End Region
+
+End Class
+End Namespace

@@ -1,0 +1,67 @@
+Imports Microsoft.VisualBasic.PowerPacks
+Imports TXTextControl
+
+Namespace Renlevo
+Partial Class OutputFrm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents menuViewFitToWidthHeight As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents panel10 As RENLEVO1.PanelNC
+    Friend WithEvents contextMenuEditShowBigPic As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents progressPanel As RENLEVO1.PanelNC
+    Public WithEvents CurrentButton As RENLEVO1.DropDownButtonOrange
+    Friend WithEvents viewPageLayoutButton As RENLEVO1.ButtonOrange
+    Friend WithEvents viewContinuousButton As RENLEVO1.ButtonOrange
+    Friend WithEvents labelNC1 As RENLEVO1.LabelNC
+    Friend WithEvents labelView As RENLEVO1.LabelNC
+    Friend WithEvents treeProgressLabel As RENLEVO1.LabelNC
+    Friend WithEvents statusStrip1 As System.Windows.Forms.StatusStrip
+    Friend WithEvents panelView As RENLEVO1.PanelNC
+    Friend WithEvents panelPage As RENLEVO1.PanelNC
+    Friend WithEvents panelNC4 As RENLEVO1.PanelNC
+    Friend WithEvents panelFit As RENLEVO1.PanelNC
+    Friend WithEvents label1 As RENLEVO1.LabelNC
+    Public WithEvents Menu_Help As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Help_OutputHelp As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Help_MoreHelp As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Help_MoreHelp_QuickStart As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Help_MoreHelp_References As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator51 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents Menu_Help_Support As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Help_Citation As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Help_About As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripMenuItem4 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents Menu_Help_LicenseKey As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Help_Updates As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Help_PurchaseInfo As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuWindow As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Window_PASSHome As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripMenuItem5 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents Menu_Window_Output As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Window_OutputGallery As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Window_Spreadsheet As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Window_Separator2 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents Menu_Window_OutputSaved1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Window_OutputSaved2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Window_OutputSaved3 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Window_OutputSaved4 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Window_OutputSaved5 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator54 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents Menu_Window_Favorites As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Window_Recent As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Window_Separator As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents Menu_Window_Last1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Window_Last2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Window_Last3 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Window_Last4 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Window_Last5 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Window_Last6 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuHelpContactUs As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripMenuItem2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents toolStripMenuItem6 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents menuViewExpandTreeview As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuViewCollapseTreeview As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuFileOutputToGallery As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuFileAutoAddToGallery As System.Windows.Forms.ToolStripMenuItem
+End Class
+End Namespace

@@ -1,0 +1,63 @@
+Namespace Renlevo
+Partial Public NotInheritable Class OutputFrm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents p159SubSel2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuGraphicsForecastingSpectrum As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_042_TSSA_2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p043TSARMA4 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuGraphicsForestPlots As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_179_MetaCProp_2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_181_MetaHazRat_2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_180_MetaMeans_2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_178_MetaProp_2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_011_FunctionPlot_3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripMenuItem39 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents menuGraphicsHistograms As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_078_Histogram As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_176_HistogramComp As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_115_HistogramComp2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripMenuItem70 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents p116CombPlot5 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p117CombPlot2_5 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripMenuItem73 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents p261Circular4 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p330Capability3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p150KapMeier2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuGraphicsLinePlots As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p118LinePlot As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p119LinePlot2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator41 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_314_3DLineChart As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_315_3DLineChart2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator20 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents p120MosaicPlots As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuGraphicsPercentilePlots As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_079_PctPlot As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_113_PctPlot2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator31 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents p116CombPlot6 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p117CombPlot2_6 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_089_PieChart_1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripMenuItem63 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents Menu_Graphics_ProbabilityPlots As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p340NormProbPlot As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p341WeibullProbPlot As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator26 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents p345ChiSquareProbPlot As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p343ExponentialProbPlot As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p344GammaProbPlot As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p346HalfNormalProbPlot As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p347LognormalProbPlot As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p342UniformProbPlot As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripMenuItem80 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents p348ProbPlotCompare As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Graphics_QCCharts As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p321XbarRChart1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p322XbarSChart1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p323XbarChart1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripMenuItem43 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents p324RChart1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents p325SChart1 As System.Windows.Forms.ToolStripMenuItem
+End Class
+End Namespace

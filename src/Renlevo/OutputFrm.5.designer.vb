@@ -1,0 +1,68 @@
+Namespace Renlevo
+Partial Public NotInheritable Class OutputFrm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents MenuToolsDataMatching As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_299_DataMatchGreedy As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_297_DataMatchOptimal As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator157 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_298_PropensityStrat As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem77 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents P397DescStatSumList2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuToolsClustRand As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents P424ClustMeans2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents P425ClustProps2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents P426ClustRates2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator153 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_184_TimeCalc_2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Analysis As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Analysis_ANOVA As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_005_ANOVA1W_1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents P301BoxCox1Way As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem66 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents P430ANCOVA2G1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents P429ANCOVA1W1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator155 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_001_ANOVA As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Glm As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents P427GLMFF As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_108_RMANOVA As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_004_MANOVA_2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator11 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents Doe2Ld As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_262_NonDetects_1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator22 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents Auc As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Analysis_MASSAppraisal As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents P370AppRatios1a As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents P372HybridMdl1b As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents P371CompSales1b As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem19 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_024_DescStat_2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_393_DescTables_2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents P397DSSList As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem64 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_153_LinReg1b As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator100 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents P373MultRegApp1d As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents P382BasMultReg1d As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_157_MultReg_2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents P286MultRegSC1d As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator94 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_015_NonLinReg_3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator97 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_096_AppraisalRatio As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_136_Comparables As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_171_Hybrid_1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator27 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents Menu_Analysis_Clustering As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_007_FCluster As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_006_HCluster_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_008_KCluster As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_009_MCluster As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_010_RCluster As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuAnalysisCorrelation As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents P374Corr1f As System.Windows.Forms.ToolStripMenuItem
+End Class
+End Namespace

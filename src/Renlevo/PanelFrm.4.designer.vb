@@ -1,0 +1,67 @@
+Namespace Renlevo
+Partial Public NotInheritable Class PanelFrm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents _menuForecastingDecomp As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_038_TSDecomp_3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _menuForecastingForecast As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _menuARIMA3 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_036_AutoARMA_3 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_038_TSDecomp_2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_039_TSESH_2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_040_TSEST_2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_041_TSESTS_2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _menuLagPlot2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _menuForecastingPartialAutocorr As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_035_AutoCorr_3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _menuForecastingPeriodograms As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_042_TSSA_4 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _menuForecastingRuns As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _menuRunsAnalysis3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _menuForecastingSerialCorrelation As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_153_LinReg1c As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _separatorToolStripMenuItem86 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents _menuMultReg1c As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _menuBasMultReg1e As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _menuMultRegSC1e As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _menuRobReg1c As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _menuSubSel2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _menuGraphicsForecastingSpectrum As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_042_TSSA_2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _menuTSARMA4 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _menuGraphicsForestPlots As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_179_MetaCProp_2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_181_MetaHazRat_2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_180_MetaMeans_2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_178_MetaProp_2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_011_FunctionPlot_3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _separatorToolStripMenuItem39b As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents _menuGraphicsHistograms As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_078_Histogram As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_176_HistogramComp As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_115_HistogramComp2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _separatorToolStripMenuItem70 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents _menuCombPlot5 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _menuCombPlot2_5 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _separatorToolStripMenuItem73 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents _menuCircular4 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _menuCapability3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _menuKapMeier2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _menuGraphicsLinePlots As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _menuLinePlot As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _menuLinePlot2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _separatorToolStripMenuItem41b As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_314_3DLineChart As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_315_3DLineChart2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _separatorToolStripMenuItem9 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents _menuMosaicPlots As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _menuGraphicsPercentilePlots As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_079_PctPlot As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_113_PctPlot2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _separatorToolStripMenuItem31 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents _menuCombPlot6 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _menuCombPlot2_6 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_089_PieChart_1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _separatorToolStripMenuItem63 As System.Windows.Forms.ToolStripSeparator
+End Class
+End Namespace

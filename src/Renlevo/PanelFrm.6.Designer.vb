@@ -1,0 +1,64 @@
+Namespace Renlevo
+Partial Public NotInheritable Class PanelFrm
+	Inherits System.Windows.Forms.Form
+	Friend WithEvents menuScatPlotMatCF3 As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents separatorToolStripMenuItem67 As System.Windows.Forms.ToolStripSeparator
+	Public WithEvents P_333_LagPlot_1 As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents menuGraphicsStemLeaf As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents menuStemLeaf0 As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents menuStemLeafBB3 As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents menuGraphicsSurfacePlots As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents menu3DSurfacePlot2 As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents separatorToolStripMenuItem15 As System.Windows.Forms.ToolStripSeparator
+	Friend WithEvents menuContourPlot2 As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents menuRSReg1c As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents separatorToolStripMenuItem49 As System.Windows.Forms.ToolStripSeparator
+	Friend WithEvents menuGraphicsTimeSeries As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents menuTimeSeriesAutocorr As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents P_035_AutoCorr_2b As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents separatorToolStripMenuItem48b As System.Windows.Forms.ToolStripSeparator
+	Public WithEvents P_034_ARIMA_2b As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents P_036_AutoARMA_2b As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents P_043_TSARMA_2b As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents menuTimeSeriesCrosscorr2 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents P_037_CrossCorr_2b As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents menuTimeSeriesData As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents P_035_AutoCorr_4b As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents P_037_CrossCorr_3b As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents P_042_TSSA_3b As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents menuTSARMA3b As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents menuTimeSeriesDecomp As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents P_038_TSDecomp_3b As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents menuTimeSeriesForecast As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents menuARIMA3b As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents P_036_AutoARMA_3b As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents P_038_TSDecomp_2b As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents P_039_TSESH_2b As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents P_040_TSEST_2b As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents P_041_TSESTS_2b As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents menuLagPlot2b As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents menuTimeSeriesPartialAutocorr As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents P_035_AutoCorr_3b As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents menuTimeSeriesPeriodograms As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents P_042_TSSA_4b As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents menuTimeSeriesRuns As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents menuRunsAnalysis3b As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents menuTimeSeriesSerialCorrelation As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents P_153_LinReg1c2 As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents separatorToolStripMenuItem131 As System.Windows.Forms.ToolStripSeparator
+	Friend WithEvents menuMultReg1c2 As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents menuBasMultReg1e2 As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents menuMultRegSC1e2 As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents menuRobReg1c2 As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents menuSubSel2b As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents menuTimeSeriesSpectrum As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents P_042_TSSA_2b As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents menuTSARMA4b As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents separatorToolStripMenuItem63b As System.Windows.Forms.ToolStripSeparator
+	Friend WithEvents menuGraphics3DPlots As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents menu3DScatPlot2 As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents menu3DSurfacePlot1 As System.Windows.Forms.ToolStripMenuItem
+	Friend WithEvents separatorToolStripMenuItem43b As System.Windows.Forms.ToolStripSeparator
+
+End Class
+End Namespace

@@ -1,0 +1,63 @@
+Namespace Renlevo
+Partial Public NotInheritable Class PanelFrm
+	Inherits System.Windows.Forms.Form
+
+    Friend WithEvents menu3DBarChart2b As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menu3DBarChart2c As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem42b As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents menu3DLineChart2b As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menu3DLineChart2c As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem57b As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents menuGraphicsFindProc As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuFileAutoSaveSettings As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuFileRecent As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem8 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents menuRunOutputSettings As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents panel4 As System.Windows.Forms.Panel
+    Friend WithEvents checkBoxAddSettingsToReport As RENLEVO1.CheckBoxNC
+    Friend WithEvents menuRunCreatePageBreaks As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents Menu_Tools_Data As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuToolsBoxCoxTransformation As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuBoxCoxSingle3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuBoxCoxMultiGroup3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuBoxCoxLinReg3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem23 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_260_DataMerge As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem76 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_093_DataReport As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_023_DataScreening As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuGrubbsTest1c As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem72 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_287_DataSim As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem74 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents menuToolsDataMatching As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_299_DataMatchGreedy As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_297_DataMatchOptimal As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem157 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_298_PropensityStrat As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem77 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents menuDescStatSumList2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuToolsClustRand As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuClustMeans2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuClustProps2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuClustRates2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem153 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_184_TimeCalc_2 As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents Menu_Analysis As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents Menu_Analysis_ANOVA As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_005_ANOVA1W_1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuBoxCox1Way As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem66 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents menuANCOVA2G1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuANCOVA1W1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem155 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_001_ANOVA As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_002_GLM As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuGLMFF As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_108_RMANOVA As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem1 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_004_MANOVA_2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem2b As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_027_DOE2LD_1 As System.Windows.Forms.ToolStripMenuItem
+End Class
+End Namespace

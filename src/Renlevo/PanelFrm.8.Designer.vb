@@ -1,0 +1,69 @@
+Namespace Renlevo
+Partial Public NotInheritable Class PanelFrm
+    Inherits System.Windows.Forms.Form
+
+    Public WithEvents P_262_NonDetects_1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem22 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_106_AUC_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Analysis_MASSAppraisal As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuAppRatios1a As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuHybridMdl1b As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuCompSales1b As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem192 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_024_DescStat_2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_393_DescTables_2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuDSSList As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem64 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_153_LinReg1b As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem100 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents menuMultRegApp1d As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuBasMultReg1d As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_157_MultReg_2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuMultRegSC1d As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem94 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_015_NonLinReg_3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem97 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_096_AppraisalRatio As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_136_Comparables As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_171_Hybrid_1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem27b As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents Menu_Analysis_Clustering As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_007_FCluster As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_006_HCluster_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_008_KCluster As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_009_MCluster As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_010_RCluster As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuAnalysisCorrelation As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuCorr1f As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_153_LinReg_2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_056_CorrMat_1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuPtBiserialCorr9 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem109 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents menuBoxCoxLinReg1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem35 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_044_CanCorr_2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuItemAn1d As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem34 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents menuBlandAltman81 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuLinsCCC As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem103 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents menuCircCorr1a As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Analysis_CurveFitting As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_177_CurveFitGen_1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuFracPolyReg As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuMicMent1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_017_CurveFitRPF As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_018_CurveFitRPS As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_020_CurveFitSF As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem110 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_356_RefInt As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem7 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_015_NonLinReg_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_013_CurveFitRPFM As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_014_CurveFitRPSM As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem3b As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_011_FunctionPlot_2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_019_ScatPlotMatCF_1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separator4 As System.Windows.Forms.ToolStripSeparator
+End Class
+End Namespace

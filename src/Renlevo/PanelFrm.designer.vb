@@ -1,0 +1,71 @@
+Namespace Renlevo
+Partial Class PanelFrm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents panelWingLineCover As RENLEVO1.PanelNC
+    Friend WithEvents panelCurvedNC7 As RENLEVO1.PanelCurvedNC
+    Friend WithEvents procPanelBack As RENLEVO1.PanelNC
+    Friend WithEvents pictureBoxBase As RENLEVO1.PictureBoxNC
+    Friend WithEvents tableLayoutPanel1 As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents panelRunButton As RENLEVO1.PanelNC
+    Friend WithEvents btnRun As RENLEVO1.ButtonGreen
+    Friend WithEvents btnAbort As RENLEVO1.ButtonRed
+    Friend WithEvents menuRunAbort As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuFileLoadExample As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents CurrentButton As RENLEVO1.DropDownButtonOrange
+    Friend WithEvents labelNC6 As RENLEVO1.LabelNC
+    Friend WithEvents panelProcInfo As RENLEVO1.PanelNC
+    Friend WithEvents panelCurved45 As RENLEVO1.PanelCurvedNC
+    Friend WithEvents labelOptNum As RENLEVO1.LabelNC
+    Friend WithEvents labelProcNum As RENLEVO1.LabelNC
+    Friend WithEvents statusStrip1 As System.Windows.Forms.StatusStrip
+    Friend WithEvents panelNC3 As RENLEVO1.PanelNC
+    Friend WithEvents labelProcName As RENLEVO1.LabelNC
+    Friend WithEvents viewToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuViewToolBar As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuViewProcInfo As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Help As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Help_ThisProc As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Help_About As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Help_Support As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Help_LicenseKey As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Help_GuideMe_Start As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Help_GuideMe_Forward As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Help_GuideMe_Backward As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Help_LoadExample As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuHelpMoreHelp As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Help_ProcWindow As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Help_MoreHelp_QuickStart As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Help_MoreHelp_References As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem3 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents Menu_Help_Citation As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem4 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents Menu_Help_Updates As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Help_PurchaseInfo As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuWindow As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Window_PASSHome As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem52 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents Menu_Window_Output As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Window_OutputGallery As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Window_Spreadsheet As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Window_Separator2 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents Menu_Window_OutputSaved1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Window_OutputSaved2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Window_OutputSaved3 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Window_OutputSaved4 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Window_OutputSaved5 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem54 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents Menu_Window_Favorites As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Window_Recent As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Window_Separator As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents Menu_Window_Last1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Window_Last2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Window_Last3 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Window_Last4 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Window_Last5 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Window_Last6 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuHelpContactUs As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents separatorToolStripMenuItem2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents menuFileOptions As System.Windows.Forms.ToolStripMenuItem
+End Class
+End Namespace

@@ -1,0 +1,69 @@
+Namespace Renlevo
+Partial Class PassForm
+    Inherits System.Windows.Forms.Form
+
+    Public WithEvents P_297_DataMatchOptimal As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator157 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_298_PropensityStrat As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem77 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents DescStatSumList2MenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuToolsClustRand As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ClustMeans2MenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ClustProps2MenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ClustRates2MenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator153 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_184_TimeCalc_2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Analysis As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Analysis_ANOVA As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_005_ANOVA1W_1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents BoxCox1WayMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem66 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents Ancova2g1MenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Ancova1w1MenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator155 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_001_ANOVA As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Glm As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents GlmffMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_108_RMANOVA As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_004_MANOVA_2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents Doe2Ld As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_262_NonDetects_1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator22 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents Auc As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents Menu_Analysis_MASSAppraisal As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AppRatios1aMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents HybridMdl1bMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CompSales1bMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem19 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_024_DescStat_2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_393_DescTables_2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DssListMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem64 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_153_LinReg1b As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator100 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents MultRegApp1dMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents BasMultReg1dMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_157_MultReg_2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MultRegSc1dMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator94 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_015_NonLinReg_3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator97 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents P_096_AppraisalRatio As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_136_Comparables As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_171_Hybrid_1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator27 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents Menu_Analysis_Clustering As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_007_FCluster As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_006_HCluster_1 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_008_KCluster As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_009_MCluster As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_010_RCluster As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuAnalysisCorrelation As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Corr1fMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_153_LinReg_2 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents P_056_CorrMat_1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PtBiserialCorr9MenuItem As System.Windows.Forms.ToolStripMenuItem
+End Class
+End Namespace

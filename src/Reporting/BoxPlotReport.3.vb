@@ -1,0 +1,144 @@
+Namespace Reporting
+Partial Friend NotInheritable Class BoxPlotReport
+
+    Private Sub RunGroupedMeans()
+
+        NoteWriter.AppendText(_inputPanel.RichTextBox_Notes, _columnHeaders(89))
+
+        _primaryValueType.VarNo = _auxFactors(_factorIndex).Var.VarNo
+        _tertiaryValueType.VarNo = _auxFactors(_currentIteration).Var.VarNo
+        _primaryValueType.InternalType = FENBEFEN.Enums._InternalType.Numeric
+        _tertiaryValueType.InternalType = FENBEFEN.Enums._InternalType.Numeric
+
+        _authorName = ColumnWriter.FormatFactor(_auxFactors(_factorIndex), _factorValue, 0)
+        _companyName = ColumnWriter.FormatFactor(_auxFactors(_currentIteration), _factorValue, 0)
+
+        _dataFilePath = _authorName
+        _reportTitle = _companyName
+
+        ' Each array has slots 0 to _groupIndex. N is raised before it is used as an index, so
+        ' slot 0 stays unused and the k-th stored value sits at index k.
+        ReDim _weightValues(_groupIndex)
+        ReDim _upperBounds(_groupIndex)
+        ReDim _factorNames(_groupIndex)
+        ReDim _levelNames(_groupIndex)
+
+        ' Clearing both samples and the result first stops counts and totals from an earlier run
+        ' carrying into this one.
+        HypothesisTests.ResetMeanStats(_meanOption)
+        HypothesisTests.ResetMeanStats(_secondMeanOption)
+        HypothesisTests.ResetTwoMeansResult(_ttest)
+
+        ' The range is inclusive at both ends. _fieldCount is the row number itself.
+        For _fieldCount = _recordCount To _lineCount
+            ' Every 1000 rows, pending window messages are processed and a progress note is
+            ' written so the form keeps responding.
+            If (_fieldCount Mod 1000) = 0 Then
+                ProgressReporter.DoEvents2()
+                NoteWriter.AppendText(_inputPanel.RichTextBox_Notes,
+                    StringTable.GetString(570922) &
+                    CStr(_fieldCount))
+            End If
+            If FilterEngine.IsRowAllowed(_fieldCount) Then
+                _primaryValueType.Row = _fieldCount
+
+                ' Row is set before each read so the value comes from the current row.
+                _dataCache = CellWriter.GetValue(_primaryValueType)
+
+                ' The two variables are checked separately. A row missing in one still counts for
+                ' the other, so the two N values can differ.
+                If Not _primaryValueType.IsMissing Then
+                    _meanOption.N = _meanOption.N + 1
+                    _weightValues(CInt(_meanOption.N)) = CDbl(_dataCache)
+                    ' The row number is kept as the label, in the slot parallel to its value.
+                    _factorNames(CInt(_meanOption.N)) = CStr(_fieldCount)
+                    ' Mean holds the running total here, not an average.
+                    _meanOption.Mean = CDbl(_meanOption.Mean + _dataCache)
+                End If
+                _tertiaryValueType.Row = _fieldCount
+                _dataCache = CellWriter.GetValue(_tertiaryValueType)
+                If Not _tertiaryValueType.IsMissing Then
+                    _secondMeanOption.N = _secondMeanOption.N + 1
+                    _upperBounds(CInt(_secondMeanOption.N)) = CDbl(_dataCache)
+                    _levelNames(CInt(_secondMeanOption.N)) = CStr(_fieldCount)
+                    _secondMeanOption.Mean = CDbl(_secondMeanOption.Mean + _dataCache)
+                End If
+            End If
+        Next
+
+    End Sub
+
+    '**************************************************************************
+    '* Name: RunTwoMeansTest
+    '* Purpose: To gather the data for a T-test for the difference between two means
+    '**************************************************************************
+
+    Private Sub RunTwoMeansTest()
+        NoteWriter.AppendText(_inputPanel.RichTextBox_Notes, _columnHeaders(3))
+
+        _primaryValueType.VarNo = _auxFactors(_factorIndex).Var.VarNo
+        _primaryValueType.InternalType = FENBEFEN.Enums._InternalType.Numeric
+
+        ' The label is formatted from the same factor and _factorValue as _projectName below.
+        _breakLabel = ColumnWriter.FormatFactor(_auxFactors(_factorIndex), _factorValue, 0)
+
+        ReDim _weightValues(_groupIndex)
+        ReDim _upperBounds(_groupIndex)
+        ReDim _factorNames(_groupIndex)
+        ReDim _levelNames(_groupIndex)
+
+        HypothesisTests.ResetMeanStats(_meanOption)
+        HypothesisTests.ResetMeanStats(_secondMeanOption)
+        HypothesisTests.ResetTwoMeansResult(_ttest)
+
+        _projectName = ColumnWriter.FormatFactor(_auxFactors(_factorIndex), _factorValue, 0)
+        ' Both samples share one variable, and each label names one of the two break levels.
+        _authorName = ColumnWriter.FormatLevels(_breakRow, _breakParams, _factors, _grid, _factorValue, _legendPosition)
+        _companyName = ColumnWriter.FormatLevels(_breakCol, _breakParams, _factors, _grid, _factorValue, _legendPosition)
+
+        ' Each sample label is the variable name joined to its level label.
+        _dataFilePath = _projectName &
+            StringTable.GetString(926351) & _authorName
+        _reportTitle = _projectName &
+            StringTable.GetString(926351) & _companyName
+
+        For _fieldCount = _recordCount To _lineCount
+            If (_fieldCount Mod 1000) = 0 Then
+                ProgressReporter.DoEvents2()
+                NoteWriter.AppendText(_inputPanel.RichTextBox_Notes,
+                    StringTable.GetString(570922) &
+                    CStr(_fieldCount))
+            End If
+            If FilterEngine.IsRowAllowed(_fieldCount) Then
+                ' The row's break level decides which sample it feeds. Rows at any other level are
+                ' skipped.
+                _rowCount = ColumnWriter.GetBreakLevel(_fieldCount, _breakParams, _factors, _grid)
+                If _rowCount = _breakRow Then
+                    _primaryValueType.Row = _fieldCount
+                    _dataCache = CellWriter.GetValue(_primaryValueType)
+                    If Not _primaryValueType.IsMissing Then
+                        _meanOption.N = _meanOption.N + 1
+                        _weightValues(CInt(_meanOption.N)) = CDbl(_dataCache)
+                        _factorNames(CInt(_meanOption.N)) = CStr(_fieldCount)
+                        _meanOption.Mean = CDbl(_meanOption.Mean + _dataCache)
+                    End If
+                End If
+                ' This is a separate If, not an Else, so if _breakRow equals _breakCol a row is
+                ' added to both samples.
+                If _rowCount = _breakCol Then
+                    _primaryValueType.Row = _fieldCount
+                    _dataCache = CellWriter.GetValue(_primaryValueType)
+                    If Not _primaryValueType.IsMissing Then
+                        _secondMeanOption.N = _secondMeanOption.N + 1
+                        _upperBounds(CInt(_secondMeanOption.N)) = CDbl(_dataCache)
+                        _levelNames(CInt(_secondMeanOption.N)) = CStr(_fieldCount)
+                        _secondMeanOption.Mean = CDbl(_secondMeanOption.Mean + _dataCache)
+                    End If
+                End If
+            End If
+        Next
+
+    End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,114 @@
+Imports System.Text
+Imports System.Math
+
+Namespace Reporting
+
+	Partial Friend NotInheritable Class CoxReportBuilder
+
+		Private Sub WriteCoxSections()
+			ReportSettings.PageLayout.OutputWidth = 7 + _model.NumActiveXs
+			_lineCount = 0
+			ReportPrinter.GetPageMetrics(6, 6, _sectionCount, _sections)
+
+			_previousValue = 0
+
+			_document.FirstSectionTitle = 1
+
+			For _currentIndex = 0 To _analysis.NumSubsets
+				If _lineCount = 0 Then
+					_document.TitleRuler = _rulers(1)
+					ReportPrinter.WriteTitleBlock(_document)
+					ProgressReporter.DoEvents2()
+					ReportPrinter.ApplyTabStops(_rulers(1), _document)
+					ReportPrinter.ApplyFormatting(_document, 1, 1)
+					ReportPrinter.WriteTitle2(StringTable.GetString(865220), 0, _document)
+					ReportPrinter.ApplyTabStops(_rulers(8), _document)
+
+					ReportPrinter.Invoke(StringTable.GetString(840588), 0, StringTable.GetString(840588), 0, StringTable.GetString(843027), 0, StringTable.GetString(647241), 0, StringTable.GetString(647241), 0, _document)
+					ReportPrinter.Invoke(StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, StringTable.GetString(843034), 0, StringTable.GetString(340963), 0, StringTable.GetString(247822), 0, _document)
+
+					ReportPrinter.ApplyFormatting(_document, 0, 0)
+				End If
+
+				_lineCount = _lineCount + 1
+
+				' Index 0 stays unused. Cells 1 to 5 fill the five columns.
+				_cellValues = New Object(7) {}
+				_cellValues(1) = _currentIndex
+				' Row 0 is the null model, with zero terms and the null log likelihood.
+				If _currentIndex = 0 Then
+					_cellValues(3) = ValueFormatter.FormatValue(_analysis.NullLogLike, _labels(6))
+					_adjustedValue = 0
+					_cellValues(2) = _currentIndex
+				Else
+					_cellValues(2) = _poissonSummaries(_currentIndex).NumXs
+					_cellValues(3) = ValueFormatter.FormatValue(_poissonSummaries(_currentIndex).LogLike, _labels(6))
+					' A model whose log likelihood does not exceed the null model's reports 0, so
+					' the value is never negative.
+					If _analysis.NullLogLike < _poissonSummaries(_currentIndex).LogLike Then
+						' Pseudo R-squared is 1 - exp((2 / (NullWeight + ModelWeight)) *
+						' (NullLogLike - LogLike)). For example, with a weight total of 100, a
+						' null log likelihood of -60 and a model log likelihood of -50, it is 1 -
+						' exp(-0.2), about 0.181.
+						_adjustedValue = 1 - Exp((2 / (_analysis.NullWeight + _analysis.ModelWeight)) * (_analysis.NullLogLike - _poissonSummaries(_currentIndex).LogLike))
+					Else
+						_adjustedValue = 0
+					End If
+				End If
+				_cellValues(4) = ValueFormatter.FormatValue(_adjustedValue, _labels(13))
+				' The gain is measured against the previous row. Resetting _previousValue to 0
+				' before the loop makes row 0's gain 0.
+				_cellValues(5) = ValueFormatter.FormatValue(_adjustedValue - _previousValue, _labels(13))
+				_previousValue = _adjustedValue
+
+				ReportPrinter.Invoke(_cellValues(1), 0, _cellValues(2), _columnGap, _cellValues(3), _columnGap, _cellValues(4), _columnGap, _cellValues(5), _columnGap, _document)
+
+				' Resetting _lineCount makes the next row reprint the title block and column
+				' headers.
+				If _lineCount = ReportSettings.PageLayout.PageLimit Or _currentIndex = _model.NumActiveXs Then
+					_lineCount = 0
+					ReportPrinter.WriteBlankLine(_document)
+				End If
+			Next
+		End Sub
+
+		Private Sub WriteSummary()
+			_outputFileName = ""
+			For _currentIndex = 1 To _model.NumActiveXs
+				' The first term gets no joining string in front of it.
+				If Len(_outputFileName) = 0 Then
+					_outputFileName = Trim(_model.B(_currentIndex)) & StringTable.GetString(193246) & _analysis.DataSet.Entries(_model.XDNum(_currentIndex)).Label
+				Else
+					' The extra string goes only before non-negative coefficients, because a
+					' negative coefficient's text already starts with its own minus sign.
+					If _model.B(_currentIndex) >= 0 Then
+						_outputFileName = _outputFileName & StringTable.GetString(959485)
+					End If
+					_outputFileName = _outputFileName & StringTable.GetString(50054) & Trim(_model.B(_currentIndex)) & StringTable.GetString(193246) & _analysis.DataSet.Entries(_model.XDNum(_currentIndex)).Label
+				End If
+			Next
+
+			ReportSettings.PageLayout.OutputWidth = 7
+			_document.TitleRuler = _rulers(4)
+			ReportPrinter.WriteTitleBlock(_document)
+			ReportPrinter.ApplyTabStops(_rulers(1), _document)
+			ReportPrinter.ApplyFormatting(_document, 1, 1)
+			_document.FirstSectionTitle = 1
+
+			ReportPrinter.WriteTitle2(StringTable.GetString(867446), 0, _document)
+			ReportPrinter.ApplyFormatting(_document, 0, 0)
+			_outputFileName = StringTable.GetString(959490) & _outputFileName & StringTable.GetString(561758)
+			ReportPrinter.WriteCells(_outputFileName, 0, _document)
+			ReportPrinter.WriteBlankLine(_document)
+
+			ReportPrinter.WriteCells(StringTable.GetString(959501), 0, _document)
+			ReportPrinter.WriteCells(StringTable.GetString(959542), 0, _document)
+			ReportPrinter.WriteCells(StringTable.GetString(959754), 0, _document)
+			ReportPrinter.WriteCells(StringTable.GetString(959952), 0, _document)
+			ReportPrinter.WriteBlankLine(_document)
+			_outputFileName = ""
+		End Sub
+
+	End Class
+
+End Namespace

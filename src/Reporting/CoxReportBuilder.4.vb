@@ -1,0 +1,173 @@
+Namespace Reporting
+    Partial Friend NotInheritable Class CoxReportBuilder
+
+#Region "Methods"
+
+        ''' <summary>
+        ''' SelectionMethod 0 fits every term at once, and any other value runs forward stepwise
+        ''' selection. TermIn is indexed by X here but by term in the stepwise branch.
+        ''' </summary>
+        Private Sub RunStepwiseSelection()
+            If _analysis.SelectionMethod = 0 Then
+                ReDim _analysis.TermIn(_analysis.DataSet.NumXs)
+                _model.NumActiveXs = _analysis.DataSet.NumXs
+                If _gridColumns Then
+                    For _termIndex = 1 To _analysis.DataSet.NumTerms
+                        ProgressReporter.DoEvents2()
+                        ' Each term's Xs are dropped from a clone, so _model keeps all Xs for the
+                        ' full fit below.
+                        _secondaryCoxModel = CType(_model.Clone, Cox.CoxModelType)
+                        ReDim _secondaryCoxModel.XDNum(_analysis.DataSet.NumXs)
+                        _catIndex = 0
+                        For _currentIndex = 1 To _analysis.DataSet.NumXs
+                            ' Xs of the other terms are packed from slot 1 up, so _catIndex ends
+                            ' as the active count.
+                            If _analysis.DataSet.Entries(_currentIndex).Term <> _termIndex Then _catIndex += 1 : _secondaryCoxModel.XDNum(_catIndex) = _currentIndex
+                        Next
+                        _secondaryCoxModel.NumActiveXs = _catIndex
+                        CoxRegressionMethods.FitModel(_analysis, _secondaryCoxModel, _records, _panel)
+                        ' This is the log-likelihood with this term left out, stored per term.
+                        _analysis.DataSet.Terms(_termIndex).LogLike = _secondaryCoxModel.LogLike
+                    Next
+                End If
+                CoxRegressionMethods.FitModel(_analysis, _model, _records, _panel)
+                _analysis.LogLike = _model.LogLike
+                _analysis.LogLike0 = _model.LogLike0
+                If _analysis.LogLike0 < _analysis.LogLike Then
+                    ' Pseudo R-squared over n = NumFailed + NumCensored. For example, LL0 = -100,
+                    ' LL = -90 and n = 50 give 2/50 * -10 = -0.4, exp(-0.4) = 0.670, so the value
+                    ' is 0.330.
+                    _analysis._adjustedValue = 1 - Math.Exp(2.0# / (_analysis.NumFailed + _analysis.NumCensored) * (_analysis.LogLike0 - _analysis.LogLike))
+                Else
+                    ' This also covers a fit that is no better than the null model, so the value
+                    ' is never negative.
+                    _analysis._adjustedValue = 0.0#
+                End If
+                CoxRegressionMethods.ComputeBaselineHazard(_analysis, _records, _model, _panel)
+                CoxRegressionMethods.ComputeResiduals(_analysis, _records, _model, _panel)
+                ' A hazard or residual error stops here, before Iterations and the layout are set.
+                If Len(_analysis.ErrorMessage) > 0 Then Return
+                _analysis.Iterations = _model.Iterations
+                InitializeLayout()
+                If Len(_analysis.ErrorMessage) > 0 Then Return
+                ' After the layout, every X is reported as in the model.
+                ReDim _analysis.TermIn(_analysis.DataSet.NumXs)
+                For _currentIndex = 1 To _analysis.DataSet.NumXs : _analysis.TermIn(_currentIndex) = 1 : Next
+            Else
+                ReDim _analysis.TermIn(_analysis.DataSet.NumTerms)
+                ' The cap keeps the step loop and _poissonSummaries within the number of terms.
+                If _analysis.MaxTerms > _analysis.DataSet.NumTerms Then _analysis.MaxTerms = _analysis.DataSet.NumTerms
+                _tiesCount = 100
+                _plotHeight = 0
+                ReDim _poissonDetails(_tiesCount)
+                ReDim _poissonSummaries(_analysis.MaxTerms + 1)
+                _secondaryCoxModel = CType(_model.Clone, Cox.CoxModelType)
+                ' The value is near -Double.MaxValue, so the first fit always beats it.
+                _logLikelihood = -1.7E+308
+                For _randomSeed = 1 To _analysis.MaxTerms
+                    _columnCount = 0
+                    ' The Xs of terms already in fill the first _seriesCount slots, and each
+                    ' candidate's Xs are appended after them.
+                    LogLinearModelHelpers.CollectDfVariables(_analysis.DataSet, _secondaryCoxModel.XDNum, _analysis.TermIn, _seriesCount)
+                    _pointCount = 0
+                    For _termIndex = 1 To _analysis.DataSet.NumTerms
+                        If LogLinearModelHelpers.IsTermReadyToAdd(_termIndex, _analysis.ModelHierarchy, _analysis.DataSet, _analysis.TermIn) = 1 Then
+                            _catIndex = _seriesCount
+                            ' This clears the previous candidate's slots, so a candidate with
+                            ' fewer df leaves no stale Xs.
+                            If _pointCount > 0 Then
+                                For _strataIndex = 1 To _pointCount
+                                    _catIndex += 1 : _secondaryCoxModel.XDNum(_catIndex) = 0
+                                Next
+                            End If
+                            _catIndex = _seriesCount : _pointCount = _analysis.DataSet.Terms(_termIndex).NumDF
+                            For _strataIndex = 1 To _pointCount : _catIndex += 1 : _secondaryCoxModel.XDNum(_catIndex) = _analysis.DataSet.Terms(_termIndex).df(_strataIndex) : Next
+                            _secondaryCoxModel.NumActiveXs = _catIndex
+                            CoxRegressionMethods.FitModel(_analysis, _secondaryCoxModel, _records, _panel)
+                            _analysis.LogLike0 = _secondaryCoxModel.LogLike0
+                            ' Only the first fit logs the null-model row, as action 0.
+                            If _plotHeight = 0 Then
+                                _plotHeight = 1
+                                _poissonDetails(_plotHeight).Action = 0 : _poissonDetails(_plotHeight).Varin = 0 : _poissonDetails(_plotHeight).LogLike = _secondaryCoxModel.LogLike0 : _poissonDetails(_plotHeight).MX = 0 : _poissonDetails(_plotHeight).NumTerms = 0
+                                _poissonSummaries(1).LogLike = _secondaryCoxModel.LogLike0 : _poissonSummaries(1).NumTerms = 0 : _poissonSummaries(1).NumXs = 0
+                            End If
+                            ' _logLikelihood is not reset per step, so a term is added only if it
+                            ' beats every earlier model.
+                            If _logLikelihood < _secondaryCoxModel.LogLike Then
+                                _logLikelihood = _secondaryCoxModel.LogLike : _columnCount = _termIndex
+                                _poissonSummaries(_randomSeed).LogLike = _secondaryCoxModel.LogLike : _poissonSummaries(_randomSeed).NumTerms = _randomSeed : _poissonSummaries(_randomSeed).NumXs = _secondaryCoxModel.NumActiveXs : _referenceCoxModel = CType(_secondaryCoxModel.Clone, Cox.CoxModelType)
+                            End If
+                        End If
+                    Next
+                    ' If no candidate improved the fit, the best model is restored and selection
+                    ' stops early.
+                    If _columnCount = 0 Then
+                        _secondaryCoxModel = CType(_referenceCoxModel.Clone, Cox.CoxModelType)
+                        Exit For
+                    Else
+                        _plotHeight += 1
+                        ' The log grows by 50 rows, and Preserve keeps the steps already logged.
+                        If _plotHeight > _tiesCount Then
+                            _tiesCount += 50 : ReDim Preserve _poissonDetails(_tiesCount)
+                        End If
+                        _poissonDetails(_plotHeight).Action = 1 : _poissonDetails(_plotHeight).Varin = _columnCount : _poissonDetails(_plotHeight).LogLike = _logLikelihood : _poissonDetails(_plotHeight).MX = _secondaryCoxModel.NumActiveXs : _poissonDetails(_plotHeight).NumTerms = _randomSeed : _rowCount2 = _columnCount : _analysis.TermIn(_columnCount) = 1 : _secondaryCoxModel = CType(_referenceCoxModel.Clone, Cox.CoxModelType)
+                        ' Method 2 also tries swaps once more than one X is active.
+                        If _secondaryCoxModel.NumActiveXs > 1 And _analysis.SelectionMethod = 2 Then
+                            ' Each accepted swap strictly raises _logLikelihood. No term set can
+                            ' repeat, so the loop ends.
+                            Do
+                                _gridRows = 0
+                                For _plotWidth = 1 To _analysis.DataSet.NumTerms
+                                    If LogLinearModelHelpers.IsTermSplittable(_plotWidth, _analysis.ModelHierarchy, _analysis.DataSet, _analysis.TermIn) = 1 Then
+                                        ' The term is taken out, and each other addable term is
+                                        ' tried in its place.
+                                        _tableRowCount = 0 : _analysis.TermIn(_plotWidth) = 0
+                                        For _poissonIndex = 1 To _analysis.DataSet.NumTerms
+                                            If LogLinearModelHelpers.IsTermReadyToAdd(_poissonIndex, _analysis.ModelHierarchy, _analysis.DataSet, _analysis.TermIn) = 1 And _poissonIndex <> _plotWidth Then
+                                                _analysis.TermIn(_poissonIndex) = 1 : LogLinearModelHelpers.CollectDfVariables(_analysis.DataSet, _secondaryCoxModel.XDNum, _analysis.TermIn, _seriesCount) : _secondaryCoxModel.NumActiveXs = _seriesCount : CoxRegressionMethods.FitModel(_analysis, _secondaryCoxModel, _records, _panel)
+                                                If _logLikelihood < _secondaryCoxModel.LogLike Then
+                                                    _referenceCoxModel = CType(_secondaryCoxModel.Clone, Cox.CoxModelType) : _logLikelihood = _secondaryCoxModel.LogLike : _tableRowCount = _poissonIndex : _gridRows = 1 : _poissonSummaries(_randomSeed).LogLike = _secondaryCoxModel.LogLike : _poissonSummaries(_randomSeed).NumTerms = _randomSeed : _poissonSummaries(_randomSeed).NumXs = _secondaryCoxModel.NumActiveXs
+                                                    _plotHeight += 1
+                                                    If _plotHeight > _tiesCount Then
+                                                        _tiesCount += 50 : ReDim Preserve _poissonDetails(_tiesCount)
+                                                    End If
+                                                    _poissonDetails(_plotHeight).Action = 2 : _poissonDetails(_plotHeight).Varin = _poissonIndex : _poissonDetails(_plotHeight).VarOut = _plotWidth : _poissonDetails(_plotHeight).LogLike = _secondaryCoxModel.LogLike : _poissonDetails(_plotHeight).MX = _secondaryCoxModel.NumActiveXs : _poissonDetails(_plotHeight).NumTerms = _randomSeed
+                                                    ' The first improving swap is kept, not the best
+                                                    ' one.
+                                                    Exit For
+                                                End If
+                                                ' The trial term is undone before the next one is
+                                                ' tried.
+                                                _analysis.TermIn(_poissonIndex) = 0 : _secondaryCoxModel = CType(_referenceCoxModel.Clone, Cox.CoxModelType)
+                                            End If
+                                        Next
+                                        ' If no replacement improved the fit, the removed term
+                                        ' goes back in.
+                                        If _tableRowCount = 0 Then _analysis.TermIn(_plotWidth) = 1
+                                    End If
+                                Next
+                            Loop While _gridRows = 1
+                        End If
+                        _secondaryCoxModel.LLBest = _logLikelihood
+                    End If
+                Next
+                ' The best model is refit, so Iterations and LogLike come from its own fit.
+                _secondaryCoxModel = CType(_referenceCoxModel.Clone, Cox.CoxModelType)
+                CoxRegressionMethods.FitModel(_analysis, _secondaryCoxModel, _records, _panel)
+                _model = CType(_secondaryCoxModel.Clone, Cox.CoxModelType)
+                _analysis.Iterations = _model.Iterations
+                _analysis.LogLike = _model.LogLike
+                If _analysis.LogLike0 < _analysis.LogLike Then
+                    _analysis._adjustedValue = 1 - Math.Exp(2.0# / (_analysis.NumFailed + _analysis.NumCensored) * (_analysis.LogLike0 - _analysis.LogLike))
+                Else
+                    _analysis._adjustedValue = 0.0#
+                End If
+                CoxRegressionMethods.ComputeBaselineHazard(_analysis, _records, _model, _panel)
+                CoxRegressionMethods.ComputeResiduals(_analysis, _records, _model, _panel)
+            End If
+        End Sub
+
+#End Region
+
+    End Class
+End Namespace

@@ -1,0 +1,284 @@
+Namespace Reporting
+    Partial Friend NotInheritable Class ReportBuilder14
+
+        ''' <summary>
+        ''' Fills the PRESS, percent error, serial correlation, normality and Durbin-Watson results
+        ''' on _model, and writes the requested per-row columns. It exits early when there are no
+        ''' observations.
+        ''' </summary>
+        Private Sub ComputeResidualStatistics()
+            NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(852735))
+
+            ' P counts the fitted coefficients. With Nax = 3, it is 4 when NoInt is 0 and 3 when
+            ' NoInt is 1.
+            _model.P = _model.Nax + 1.0 - _model.Model2.NoInt
+            _model.NonPredictors = _model.N - _model.P
+            _model.NonPredictorsMinusOne = _model.N - _model.P - 1
+
+            _densityFactor = 0
+            _markerRadius = 0
+
+            If _model.N > 0 Then
+                ' Example: P = 4 and N = 100 give 0.08, 0.12 and 0.4. When N is zero, all four
+                ' values fall back to 100.
+                _binWidth = 2 * _model.P / _model.N
+                _dampingFactor = 2.5
+                _scaleFactor = 3 * _model.P / _model.N
+                _zoomLevel = 2 * Math.Sqrt(_model.P / _model.N)
+            Else
+                _binWidth = 100
+                _dampingFactor = 100
+                _scaleFactor = 100
+                _zoomLevel = 100
+            End If
+
+            _model.Press = 0
+            _model.PressAbs = 0
+            _model.SumAbsResid = 0
+
+            ' -1.7E+308 marks a missing value throughout. Here it means there is no previous
+            ' residual yet.
+            _adjustedRSquared = -1.7E+308
+            If _annotationItems(230).ParagraphValues(0) > 0 Then
+                _model.DfBetasFlag = 1
+                ReDim _matrixValues(_model.Nobs, _model.MaxCases)
+            ElseIf (_annotationItems(260).ParagraphValues(0) <> 0 And _annotationItems(241).ParagraphValues(0) <> 0) Then
+                _model.DfBetasFlag = 2
+            Else
+                _model.DfBetasFlag = 0
+            End If
+            ' With no observations, an error is set and nothing is computed.
+            If _model.Nobs > 0 Then
+                ReDim _model.Arrays.Resid(_model.Nobs)
+            Else
+                _model.FormError = StringTable.GetString(897757)
+                Exit Sub
+            End If
+            _pageNumber = 24
+            ReDim _sampleValues(_pageNumber)
+            ReDim _model.Matrices.SerialCorr(_pageNumber)
+            For _rowIndex = 0 To _pageNumber
+                ' The sentinel makes lag products skip the slots not yet filled by real rows.
+                _sampleValues(_rowIndex) = -1.7E+308
+                _model.Matrices.SerialCorr(_rowIndex) = 0.0
+            Next
+            ' Caps the lag count at Nobs - 5, so Nobs = 20 gives lags 0 to 15. With fewer than 5
+            ' rows it turns negative and the lag loops do not run. The arrays stay sized 24, so
+            ' indexes stay in range.
+            If _pageNumber + 5 > _model.Nobs Then _pageNumber = _model.Nobs - 5
+
+            _model.NumNoMissResid = 0
+            _model.AAPError = 0.0
+            _model.AAPErrorN = 0.0
+
+            For CurrentAlpha = 1 To _model.Nobs
+                _precision = _model.Arrays.RowUsed(CurrentAlpha)
+                RegressionEngine2.ComputePrediction(_precision, _currentRow, _model)
+                If (CurrentAlpha Mod 200) = 0 Then
+                    ProgressReporter.DoEvents2()
+                    NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & Math.Abs(_precision))
+                End If
+                ' Shifts the window before slot 0 is overwritten, so slot k holds the residual
+                ' from k rows back.
+                For _rowIndex = _pageNumber To 1 Step -1
+                    _sampleValues(_rowIndex) = _sampleValues(_rowIndex - 1)
+                Next
+
+                _sampleValues(0) = _currentRow.Interval.Residual
+
+                If _currentRow.Y <> -1.7E+308 Then
+                    If _model.DfBetasFlag = 1 Then
+                        For _rowIndex2 = 0 To _model.Nax
+                            _rowIndex = _model.i(_rowIndex2)
+                            If _rowIndex <> 0 Then
+                                _matrixValues(CurrentAlpha, _rowIndex) = _currentRow.Interval.DfBetas(_rowIndex)
+                            Else
+                                _matrixValues(CurrentAlpha, _model.NaxPlusOne) = _currentRow.Interval.DfBetas(_rowIndex)
+                            End If
+                        Next
+                    End If
+                    _model.SumAbsResid = _model.SumAbsResid + Math.Abs(_currentRow.Interval.Residual)
+
+                    ' When Y is near zero, the percent error divides by the prediction instead.
+                    ' When both are zero, the bare absolute residual is added. Example: residual 2
+                    ' and Y 10 add 0.2.
+                    If Math.Abs(_currentRow.Y) > ReportSettings.Epsilon Then
+                        _model.AAPError = _model.AAPError + Math.Abs(_currentRow.Interval.Residual / _currentRow.Y)
+                        _model.AAPErrorN = _model.AAPErrorN + 1
+                    ElseIf Math.Abs(_currentRow.Interval.Predicted) > 0 Then 'if the denominator in APE formula is zero..but not the estimate itself
+                        _model.AAPError = _model.AAPError + Math.Abs(_currentRow.Interval.Residual / _currentRow.Interval.Predicted)
+                        _model.AAPErrorN = _model.AAPErrorN + 1
+                    Else
+                        _model.AAPError = _model.AAPError + Math.Abs(_currentRow.Interval.Residual)
+                        _model.AAPErrorN = _model.AAPErrorN + 1
+                    End If
+
+                    For _rowIndex = 0 To _pageNumber
+                        ' Skips lags that would reach before the first row.
+                        If CurrentAlpha - _rowIndex > 0 Then
+                            If (_sampleValues(0) <> -1.7E+308) And (_sampleValues(_rowIndex) <> -1.7E+308) Then
+                                _model.Matrices.SerialCorr(_rowIndex) = _model.Matrices.SerialCorr(_rowIndex) + _sampleValues(0) * _sampleValues(_rowIndex)
+                            End If
+                        End If
+                    Next
+
+                    ' Only rows with a hat value above Epsilon and below 1 enter PRESS and both
+                    ' Durbin-Watson sums.
+                    If _currentRow.Interval.HatDiag > ReportSettings.Epsilon And _currentRow.Interval.HatDiag < 1 Then
+                        _pValue = _currentRow.Interval.PressResid
+
+                        _model.PressAbs = _model.PressAbs + Math.Abs(_currentRow.Interval.PressResid)
+                        _model.Press = _model.Press + _currentRow.Interval.PressResid ^ 2
+                        _densityFactor = _densityFactor + (_currentRow.Interval.Residual ^ 2)
+                        ' The first qualifying residual adds only to the denominator; differences
+                        ' start with the second one.
+                        If _adjustedRSquared <> -1.7E+308 Then
+                            _markerRadius = _markerRadius + (_currentRow.Interval.Residual - _adjustedRSquared) ^ 2
+                        End If
+                        _adjustedRSquared = _currentRow.Interval.Residual
+                    End If
+
+                    If _currentRow.Interval.Residual <> -1.7E+308 Then
+                        _model.NumNoMissResid = _model.NumNoMissResid + 1
+                        ' Resid is 1-based and holds only non-missing residuals, packed together.
+                        _model.Arrays.Resid(_model.NumNoMissResid) = _currentRow.Interval.Residual
+                    End If
+                ElseIf _model.DfBetasFlag = 1 Then
+                    For _rowIndex2 = 1 To _model.NaxPlusOne
+                        _rowIndex = _model.i(_rowIndex2)
+                        _matrixValues(CurrentAlpha, _rowIndex) = -1.7E+308
+                    Next
+                End If
+                If _model.Series.NumSVC > 0 Then
+                    For _rowIndex = 1 To _model.Series.NumSV
+                        If _model.Series.SV(_rowIndex).Active = 1 Then
+                            Select Case _rowIndex
+                                Case 1
+                                    CellWriter.AddWeighted(_currentRow.Interval.Predicted, _precision, _model.Series.SV(_rowIndex).FCol)
+                                Case 2
+                                    CellWriter.AddWeighted(_currentRow.Interval.Residual, _precision, _model.Series.SV(_rowIndex).FCol)
+                                Case 3
+                                    CellWriter.AddWeighted(_currentRow.Interval.BaselineTerm.SE, _precision, _model.Series.SV(_rowIndex).FCol)
+                                Case 4
+                                    CellWriter.AddWeighted(_currentRow.Interval.BaselineTerm.Lower, _precision, _model.Series.SV(_rowIndex).FCol)
+                                Case 5
+                                    CellWriter.AddWeighted(_currentRow.Interval.BaselineTerm.Upper, _precision, _model.Series.SV(_rowIndex).FCol)
+                                Case 6
+                                    CellWriter.AddWeighted(_currentRow.Interval.AlternateBounds.SE, _precision, _model.Series.SV(_rowIndex).FCol)
+                                Case 7
+                                    CellWriter.AddWeighted(_currentRow.Interval.AlternateBounds.Lower, _precision, _model.Series.SV(_rowIndex).FCol)
+                                Case 8
+                                    CellWriter.AddWeighted(_currentRow.Interval.AlternateBounds.Upper, _precision, _model.Series.SV(_rowIndex).FCol)
+                                Case 9
+                                    CellWriter.AddWeighted(_currentRow.Interval.StudentizedResid, _precision, _model.Series.SV(_rowIndex).FCol)
+                                Case 10
+                                    CellWriter.AddWeighted(_currentRow.Interval.HatDiag, _precision, _model.Series.SV(_rowIndex).FCol)
+                                Case 11
+                                    CellWriter.AddWeighted(_currentRow.Interval.CookD, _precision, _model.Series.SV(_rowIndex).FCol)
+                                Case 12
+                                    CellWriter.AddWeighted(_currentRow.Interval.DfFits, _precision, _model.Series.SV(_rowIndex).FCol)
+                                Case 13
+                                    CellWriter.AddWeighted(_currentRow.Interval.RStudent, _precision, _model.Series.SV(_rowIndex).FCol)
+                                Case 14
+                                    CellWriter.AddWeighted(_currentRow.Interval.CovRatio, _precision, _model.Series.SV(_rowIndex).FCol)
+                                Case 15
+                                    If _model.Robust.Active = 0 Then Exit Select
+                                    CellWriter.AddWeighted(_currentRow.RobustWeight, _precision, _model.Series.SV(_rowIndex).FCol)
+                                Case 16 'dfbetas all
+                                    ' Offsets from NoInt so the first DfBetas value always lands
+                                    ' in FCol.
+                                    For _startIndex = _model.Model2.NoInt To _model.Nax
+                                        _labelCount = _model.i(_startIndex)
+                                        CellWriter.AddWeighted(_currentRow.Interval.DfBetas(_labelCount), _precision, _model.Series.SV(_rowIndex).FCol + _startIndex - _model.Model2.NoInt)
+                                    Next
+                                Case 19 'x matrix
+                                    For _startIndex = 1 To _model.Nax
+                                        _labelCount = _model.i(_startIndex)
+                                        CellWriter.AddWeighted(_currentRow.Data.Xd(_labelCount), _precision, _model.Series.SV(_rowIndex).FCol + _startIndex - 1)
+                                    Next
+                            End Select
+                        End If
+                    Next
+                End If
+
+            Next
+
+            If _model.Series.NumSVC > 0 Then
+
+                ' The inverse is prepared only when one of the two matrix outputs is requested.
+                If (_model.Series.SV(17).Active = 1) Or (_model.Series.SV(18).Active = 1) Then RowPredictor.PrepareInverseMatrix(_model)
+
+                If _model.Series.SV(17).Active = 1 Then
+                    For _rowIndex = 1 To _model.Nax + Math.Abs(_model.Model2.Intercept)
+                        For _labelCount = 1 To _model.Nax + Math.Abs(_model.Model2.Intercept)
+                            CellWriter.AddWeighted(_model.Matrices.XXI(_rowIndex, _labelCount), _labelCount, _model.Series.SV(17).FCol + _rowIndex - 1)
+                        Next
+                    Next
+                End If
+
+                If _model.Series.SV(18).Active = 1 Then
+                    For _rowIndex = 1 To _model.Nax + Math.Abs(_model.Model2.Intercept)
+                        For _labelCount = 1 To _model.Nax + Math.Abs(_model.Model2.Intercept)
+                            ' Each entry is XXI times Mse. A negative Mse writes the missing
+                            ' marker instead.
+                            If _model.Mse >= 0 Then
+                                CellWriter.AddWeighted(_model.Matrices.XXI(_rowIndex, _labelCount) * _model.Mse, _labelCount, _model.Series.SV(18).FCol + _rowIndex - 1)
+                            Else
+                                CellWriter.AddWeighted(-1.7E+308, _labelCount, _model.Series.SV(18).FCol + _rowIndex - 1)
+                            End If
+                        Next
+                    Next
+
+                End If
+            End If
+            ProgressReporter.DoEvents2()
+
+            If _model.AAPErrorN > 0 Then
+                ' Mean absolute percent error. Example: a sum of 1.5 over 30 rows gives 5.
+                _model.AAPError = _model.AAPError / _model.AAPErrorN * 100
+            End If
+
+            ' Divides each lag sum by the lag-0 sum, leaving lag 0 as the raw sum. It is skipped
+            ' when lag 0 is at or below Epsilon, to avoid dividing by zero. Example: lag-0 sum 50
+            ' and lag-1 sum 10 give 0.2.
+            If _model.Matrices.SerialCorr(0) > ReportSettings.Epsilon Then
+                For _rowIndex = 1 To _pageNumber
+                    If Not IsNothing(_model.Matrices.SerialCorr(_rowIndex)) Then _model.Matrices.SerialCorr(_rowIndex) = _model.Matrices.SerialCorr(_rowIndex) / _model.Matrices.SerialCorr(0)
+                Next
+            End If
+
+            NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(597571))
+            NonparametricTests.Initialize(_model.NtdMoments)
+            If _model.NumNoMissResid > 0 Then
+                ' Trims Resid to the filled count. Moments are taken before sorting; the two
+                ' normality tests receive the sorted residuals.
+                ReDim Preserve _model.Arrays.Resid(_model.NumNoMissResid)
+                HypothesisTests.ComputeRankMoments(_model.NumNoMissResid, _model.Arrays.Resid, 0, _model.NtdMoments.MaxMoments, _model.Matrices.SsResid, _model.Matrices.MuResid, _panel)
+                NonparametricTests.Release(_model.NumNoMissResid, _model.Matrices.SsResid, _model.Matrices.MuResid, _model.NtdMoments)
+                ArraySorter.Sort(_model.NumNoMissResid, _model.Arrays.Resid)
+                Sampler.ComputeWilkProb(_model.NumNoMissResid, _model.Arrays.Resid, _model.SWilk, _model.SWilkProb, _legendPosition)
+                Sampler.AndersonDarling(_model.NumNoMissResid, _model.Arrays.Resid, 2, _model.AndersonDarling, _model.ADProb, _legendPosition)
+                ProgressReporter.DoEvents2()
+
+            End If
+            ' Stays missing unless Press is positive. Example: Press 40 and Sst 100 give 0.6.
+            ' Negative results are clamped to 0.
+            _model.PressR2 = -1.7E+308
+            If _model.Press > 0 Then
+
+                _model.PressR2 = 1 - (_model.Press / _model.Sst)
+                If _model.PressR2 < 0 Then _model.PressR2 = 0
+
+            End If
+            If Math.Abs(_densityFactor) > ReportSettings.Epsilon Then
+                ' Example: a squared-difference sum of 30 over a squared-residual sum of 15 gives
+                ' 2.
+                _model.DurbinWatson.DW = _markerRadius / _densityFactor    'DW approx=Sum(res[t]-res[t-1])^2 / sum(res[t]^2)
+            Else
+                _model.DurbinWatson.DW = -1.7E+308
+            End If
+
+        End Sub
+
+    End Class
+End Namespace
