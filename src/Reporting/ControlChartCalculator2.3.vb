@@ -14,16 +14,13 @@ Partial Friend NotInheritable Class ControlChartCalculator2
 	Private _blankText As String
 	Private _chartCount As Integer
 	Private _segmentCount2 As Integer
-	Private _chartNumbers() As Integer
 	Private _chartFields() As ReportTypes.CellRecord
 	Private _xbarPoints() As ChartTypes.Xbartype
 	Private _chartParams As ChartTypes.QCXbarParmsType
 	Private _groupLabel As String
 	Private _chartLabel As String
 	Private _captions() As String
-	Private _rulers() As ReportTypes.RulerType
 	Private _rulerCount2 As Integer
-	Private _sectionLists() As ReportTypes.SectionListType
 	Private _currentSubgroup As Integer
 	Private _sectionListStart As Integer
 	Private _sectionListEnd As Integer

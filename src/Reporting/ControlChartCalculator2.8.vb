@@ -6,11 +6,9 @@ Partial Friend NotInheritable Class ControlChartCalculator2
     Private _shearLoad As Double
     Private _countScale As Double
     Private _centerValue As Double
-    Private _lowerBoundBuffer As Double()
     Private _gammaFactor As Double
     Private _alphaFactor As Double
     Private _combinedEstimate As Double
-    Private _loadVector As Double()
     Private _pointY As Double
     Private _combinedUpperSigma As Double
     Private _dampingScale As Double

@@ -36,11 +36,8 @@ Partial Friend NotInheritable Class DistanceAnalysis
     Private _expectedValue As Double
     Private Correlation As Double
     Private _expectedDistances() As Double
-    Private _candidateHeight As Double
 
     Private _rowTotals() As Double
-    Private _currentHeight As Double
-    Private _mergeHeight As Double
     Private Threshold As Double
     Private ScaleFactor As Double
     Private SelectedIndex As Integer
@@ -54,7 +51,6 @@ Partial Friend NotInheritable Class DistanceAnalysis
     ''' as empty, but calling .Length on it throws.
     ''' </summary>
     Private _errorMessage As String
-    Private _minValue As Double
     Private _panel As FENBEFEN.PanelFrm
 
     Private _gradientMatrix(,) As Double
@@ -65,19 +61,14 @@ Partial Friend NotInheritable Class DistanceAnalysis
     Private _clusterSizes() As Integer
     Private _pairRow As Integer
     Private TopMargin As Integer
-    Private _pairRowIndices() As Integer
     Private ColumnPosition As Integer
     Private BottomMargin As Integer
     Private _scatPlotIn As ReportTypes.ScatPlotInType
     Private GridDivisions As Integer
     Private TickCount As Integer
-    Private _convergedFlag As Integer
     Private SectionCount As Integer
-    Private _columnCursor As Integer
     Private _pairColumn As Integer
-    Private _pairCounter As Integer
     Private LineWidth As Integer
-    Private _previousSize As Integer
     Private _rowRight As Integer
     Private _rowLeft As Integer
     Private _colRight As Integer
@@ -85,21 +76,14 @@ Partial Friend NotInheritable Class DistanceAnalysis
     Private _pairSource As Integer
     Private _colLeft As Integer
     Private _loopLeft As Integer
-    Private _loopRight As Integer
-    Private _newClusterIndex As Integer
     Private _levelTotals() As Integer
-    Private _mergeBounds() As Integer
     Private NumericWidth As Integer
     Private _lastIndex As Integer
     Private _progressTicks As Integer
-    Private _mergePhase As Integer
-    Private SignificantDigits As Integer
-    Private _clusterStart As Integer
     Private _matrixColumns As Integer
     Private _matrixSize As Integer
     Private LastRow As Integer
     Private SeedValue As Integer
-    Private _iterationLimit As Integer
     Private _writeCount As Integer
     Private _matrixRows As Integer
 
@@ -107,7 +91,6 @@ Partial Friend NotInheritable Class DistanceAnalysis
     Private ReplicateCount As Integer
 
     Private ConfidenceLevel As Double
-    Private _iterationCount As Integer
 
     Private MeanError As Double
     Private AlphaLevel As Double
@@ -120,8 +103,6 @@ Partial Friend NotInheritable Class DistanceAnalysis
 
     Private _seedValue As Integer
     Private _epsilon As Double
-    Private _neighbourStart As Integer
-    Private _neighbourEnd As Integer
     Private _previousEnd As Integer
     Private _previousStart As Integer
     Private SubsetSize As Integer
@@ -158,13 +139,11 @@ Partial Friend NotInheritable Class DistanceAnalysis
     Private TabIndex As Integer
 
     Private _levelCounts() As Integer
-    Private _stepSize As Double
     Private _innerIndex As Integer
 
     Private _rowHeaders() As String
     Private _columnHeaders() As String
     Private _messages() As String
-    Private _totalVariance As Double
 
     ''' <summary>
     ''' A bound of 10 allocates eleven elements, indices 0 through 10, when the instance is
@@ -191,7 +170,6 @@ Partial Friend NotInheritable Class DistanceAnalysis
     Private _lowerBound As Integer
     Private _upperBound As Integer
     Private _pageCount As Integer
-    Private _sortOrder() As Integer
     Private Spacing As Double
     Private _plotMode As Integer
     Private _plotTypes() As ScatterPlots.ScatterPlotType
@@ -203,10 +181,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
     Private _rowLabel As String
     Private _columnLabel As String
     Private _sampleSize As Integer
-    Private _previousStress As Double
-    Private _currentStress As Double
 
-    Private _nextStress As Double
 
     Private _clusterCentres() As Double
     Private _crossProducts(,) As Double
@@ -224,13 +199,8 @@ Partial Friend NotInheritable Class DistanceAnalysis
     Private _crossProductsB(,) As Double
     Private _factors() As Factors.FactorType
     Private _outputFile As String
-    Private _normalizer As Double
-    Private _clusterSum As Double
     Private LowerLimit As Double
     Private _dataColumns As Integer
-    Private _dimensionCursor As Integer
-    Private _stressNumerator As Double
-    Private Specificity As Double
     Private _dimensionCount As Integer
     Private _selectedFactors() As Factors.FactorType
     Private _inputFile As String
@@ -238,11 +208,8 @@ Partial Friend NotInheritable Class DistanceAnalysis
     Private _varInfo As ImportModels.VarInfoType
     Private _valueItems() As DataTypes.ValueType
 
-    Private _rightDivisor As Double
-    Private _nextDivisor As Double
 
     Private _sectionTitles() As String
-    Private _leftDivisor As Double
     Private _distance As Double
     Private _deltaX As Double
     Private _deltaY As Double
@@ -255,12 +222,10 @@ Partial Friend NotInheritable Class DistanceAnalysis
     Private Eigenvalues() As Double
 
     Private _labels() As String
-    Private _coordinates(,) As Double
     Private TagObjects() As Object
     Private _footerText As String
 
     Private Gradients() As Double
-    Private JacobianMatrix(,) As Double
 
 End Class
 End Namespace

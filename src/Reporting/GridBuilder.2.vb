@@ -2,23 +2,18 @@ Namespace Reporting
 Partial Friend NotInheritable Class GridBuilder
 
     Private ShiftCoefficients(,) As Double
-    Private _capacityMatrix(,) As Double
     Private Grid(,) As Double
     Private GridCounts(,) As Double
     Private _rotatedMatrix(,) As Double
     Private Scale As Double
     Private Ratio As Double
     Private WeightMatrix(,) As Double
-    Private _chartTitle As String
     Private Panel As FENBEFEN.PanelFrm
-    Private _sectionIndex As Integer
     Private _colIndex As Integer
     Private _srcRow As Integer
     Private _labelCount As Integer
     Private _dstRow As Integer
-    Private _activeFlags() As Integer
     Private _innerIndex As Integer
-    Private _criticalSection As Integer
     Private _currentCol As Integer
     Private Values() As Double
     Private TransposedMatrix(,) As Double
@@ -27,12 +22,8 @@ Partial Friend NotInheritable Class GridBuilder
     Private LeftMatrix(,) As Double
     Private _columnLimit As Integer
     Private _hiddenCount As Integer
-    Private RowVector() As Integer
-    Private _sampleCount2 As Integer
     Private RowCount As Integer
     Private TotalRows As Integer
-    Private _lineStyle As Integer
-    Private SectionCount As Integer
     Private _accumulator As Double
     Private _inputMatrix(,) As Double
     Private TotalBase As Double

@@ -11,7 +11,6 @@ Partial Friend NotInheritable Class GridBuilder
     Private _rowCount2 As Integer
     Private _confidence As Double
     Private _degreesOfFreedom As Double
-    Private _matrixB(,) As Double
     Private _chiSquare As Double
     Private _rowValueB As Double
     Private _pointCount As Integer

@@ -1,8 +1,6 @@
 Namespace Reporting
     Partial Friend NotInheritable Class GridBuilder
 
-        Private DecimalPlaces As Integer
-        Private Header As ReportTypes.HeType
         Private _printMode As MatrixPrinter.MatPrintType
         Private _formCode As Integer
         Private _headerMode As Integer

@@ -35,7 +35,6 @@ Partial Friend NotInheritable Class ImportForm
     Friend WithEvents _finishButton As RENLEVO1.ButtonNC
     Friend WithEvents _nextButton As RENLEVO1.ButtonNC
     Friend WithEvents _backButton As RENLEVO1.ButtonNC
-    Friend WithEvents _cancelButton As RENLEVO1.ButtonNC
     Friend WithEvents _buttonsPanel As RENLEVO1.PanelNC
     Friend WithEvents _blueBorderPanel1 As RENLEVO1.PanelBlueBorder
     Friend WithEvents _labelTopPanel1 As RENLEVO1.PanelLabelTop
@@ -51,9 +50,6 @@ Partial Friend NotInheritable Class ImportForm
     Friend WithEvents _varNamesRowComboBox As RENLEVO1.ComboBoxNC
     Friend WithEvents _textTypeGroupPanel As RENLEVO1.PanelNC
     Friend WithEvents _delimitedRadioButton As RENLEVO1.RadioButtonNC
-    Friend WithEvents _label8 As RENLEVO1.LabelNC
-    Friend WithEvents _label7 As RENLEVO1.LabelNC
-    Friend WithEvents _label3 As RENLEVO1.LabelNC
     Friend WithEvents _fixedWidthRadioButton As RENLEVO1.RadioButtonNC
     Friend WithEvents _dataPreviewGroupPanel As RENLEVO1.PanelHeadingUnderlineTop
     Friend WithEvents _blueBorderPanel3 As RENLEVO1.PanelBlueBorder

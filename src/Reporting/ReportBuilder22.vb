@@ -93,7 +93,6 @@ Partial Friend NotInheritable Class ReportBuilder22
     ''' _rowIndex and RowIndex are separate fields that differ only by the underscore. Renaming
     ''' either without it would collide, because VB names ignore case.
     ''' </summary>
-    Private _rowIndex As Integer
 
     Private _bootstrapReps As Integer
     Private _lineStyleIndex As Integer
@@ -108,14 +107,12 @@ Partial Friend NotInheritable Class ReportBuilder22
     Private _columnValue As Integer
 
     Private _columnIndex As Integer
-    Private AlphaIndex As Integer
     ''' <summary>
     ''' _columnOffset and ColumnOffset are two distinct fields that differ only by the underscore,
     ''' so edits must keep that difference.
     ''' </summary>
     Private _columnOffset As Integer
     Private _displayMode As Integer
-    Private LinesOnPage As Integer
 
     Private _residualValues As Double()
     Private Results As BootSettings.MRType

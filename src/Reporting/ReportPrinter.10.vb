@@ -223,12 +223,6 @@ Partial Module ReportPrinter
         Wide = 2
     End Enum
 
-    Public Enum CellKind
-        [Single] = 0
-        OneAndHalf = 1
-        [Double] = 2
-    End Enum
-
     Public Enum AlignmentKind
         Hidden = 0
         Shown = 1
