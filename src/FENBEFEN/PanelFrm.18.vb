@@ -428,7 +428,7 @@ Partial Public NotInheritable Class PanelFrm
                     Dim cp As New ClipboardPasteUndoAction
                     Dim success As Boolean = Spreadsheet(_activeIndex).UndoManager.PerformUndoAction(cp)
                 Case GetMenuItemQ().Name
-                    Dim cp As New Reporting.CustomUndoAction
+                    Dim cp As New Reporting.FocusUndoAction
                     Dim success As Boolean = Spreadsheet(_activeIndex).UndoManager.PerformUndoAction(cp)
                 Case GetMenuItemL().Name
                     Dim success As Boolean = Spreadsheet(_activeIndex).UndoManager.Undo()

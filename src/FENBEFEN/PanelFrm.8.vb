@@ -209,7 +209,7 @@ Partial Public NotInheritable Class PanelFrm
                         ' 417.
                         Case 28
                             Dim ContourGridBuilder As New Reporting.ContourGridBuilder
-                            ContourGridBuilder.BuildGrid(ProcIdNum, ControlDefs, Me)
+                            ContourGridBuilder.CreateContourPlot(ProcIdNum, ControlDefs, Me)
                         Case 29
                             Dim CodeTableReport As New Reporting.CodeTableReport
                             CodeTableReport.BuildTable(ProcIdNum, ControlDefs, Me)
