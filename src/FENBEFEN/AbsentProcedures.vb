@@ -1,0 +1,175 @@
+' Stand-ins for the procedure classes that the run switch (FENBEFEN.PanelFrm.RunProcedure) names
+' and the first commit does not hold, then for the entry methods of the classes it holds without
+' the entry (their panel reading and data loading are not in the first commit either). Each entry
+' throws NotImplementedException naming its procedure until the class is written.
+Namespace FENBEFEN
+
+    ''' <summary>Procedure 166.</summary>
+    Friend NotInheritable Class FreqTables9
+        Friend Sub BuildTables(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
+            Throw New NotImplementedException("procedure " & procedureId & " (FreqTables9) is not in this build")
+        End Sub
+    End Class
+
+    ''' <summary>Procedure 303.</summary>
+    Friend NotInheritable Class PointBiserialCorr
+        Friend Sub Calculate(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
+            Throw New NotImplementedException("procedure " & procedureId & " (PointBiserialCorr) is not in this build")
+        End Sub
+    End Class
+
+    ''' <summary>Procedure 311.</summary>
+    Friend NotInheritable Class OutlierTests
+        Friend Sub AnalyzeOutliers(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
+            Throw New NotImplementedException("procedure " & procedureId & " (OutlierTests) is not in this build")
+        End Sub
+    End Class
+
+    ''' <summary>Procedure 312.</summary>
+    Friend NotInheritable Class TTestPairedEq
+        Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
+            Throw New NotImplementedException("procedure " & procedureId & " (TTestPairedEq) is not in this build")
+        End Sub
+    End Class
+
+    ''' <summary>Procedure 313.</summary>
+    Friend NotInheritable Class TTestPairedNI
+        Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
+            Throw New NotImplementedException("procedure " & procedureId & " (TTestPairedNI) is not in this build")
+        End Sub
+    End Class
+
+    ''' <summary>Procedure 319.</summary>
+    Friend NotInheritable Class StemLeafClass
+        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
+            Throw New NotImplementedException("procedure " & procedureId & " (StemLeafClass) is not in this build")
+        End Sub
+    End Class
+
+    ''' <summary>Procedure 320.</summary>
+    Friend NotInheritable Class StemLeafBBClass
+        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
+            Throw New NotImplementedException("procedure " & procedureId & " (StemLeafBBClass) is not in this build")
+        End Sub
+    End Class
+
+    ''' <summary>Procedure 331.</summary>
+    Friend NotInheritable Class NormalityTestsType
+        Friend Sub RunNormalityTests(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
+            Throw New NotImplementedException("procedure " & procedureId & " (NormalityTestsType) is not in this build")
+        End Sub
+    End Class
+
+    ''' <summary>Procedure 366.</summary>
+    Friend NotInheritable Class MinSpanTreeCode
+        Friend Sub BuildMinSpanTree(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
+            Throw New NotImplementedException("procedure " & procedureId & " (MinSpanTreeCode) is not in this build")
+        End Sub
+    End Class
+
+    ''' <summary>Procedure 367.</summary>
+    Friend NotInheritable Class ShortestRouteCode
+        Friend Sub ComputeShortestRoute(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
+            Throw New NotImplementedException("procedure " & procedureId & " (ShortestRouteCode) is not in this build")
+        End Sub
+    End Class
+
+    ''' <summary>Procedure 368.</summary>
+    Friend NotInheritable Class MaxFlowCode
+        Friend Sub RunMaxFlow(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
+            Throw New NotImplementedException("procedure " & procedureId & " (MaxFlowCode) is not in this build")
+        End Sub
+    End Class
+
+    ''' <summary>Procedure 369.</summary>
+    Friend NotInheritable Class MinCostFlowCode
+        Friend Sub RunFlowAnalysis(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
+            Throw New NotImplementedException("procedure " & procedureId & " (MinCostFlowCode) is not in this build")
+        End Sub
+    End Class
+
+    ''' <summary>Procedure 380.</summary>
+    Friend NotInheritable Class TransshipmentCode
+        Friend Sub GenerateReport(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
+            Throw New NotImplementedException("procedure " & procedureId & " (TransshipmentCode) is not in this build")
+        End Sub
+    End Class
+
+    ''' <summary>Procedure 397.</summary>
+    Friend NotInheritable Class DescTablesToDatabase
+        Friend Sub BuildTables(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
+            Throw New NotImplementedException("procedure " & procedureId & " (DescTablesToDatabase) is not in this build")
+        End Sub
+    End Class
+
+    ''' <summary>Procedure 410.</summary>
+    Friend NotInheritable Class TTestPairedSup
+        Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
+            Throw New NotImplementedException("procedure " & procedureId & " (TTestPairedSup) is not in this build")
+        End Sub
+    End Class
+
+    ''' <summary>Procedure 411.</summary>
+    Friend NotInheritable Class TTest1NI
+        Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
+            Throw New NotImplementedException("procedure " & procedureId & " (TTest1NI) is not in this build")
+        End Sub
+    End Class
+
+    ''' <summary>Procedure 412.</summary>
+    Friend NotInheritable Class TTest1Sup
+        Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
+            Throw New NotImplementedException("procedure " & procedureId & " (TTest1Sup) is not in this build")
+        End Sub
+    End Class
+
+    ''' <summary>Procedure 413.</summary>
+    Friend NotInheritable Class TTest1Eq
+        Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
+            Throw New NotImplementedException("procedure " & procedureId & " (TTest1Eq) is not in this build")
+        End Sub
+    End Class
+
+    ''' <summary>Procedure 424.</summary>
+    Friend NotInheritable Class ClusRandMeansDatabase
+        Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
+            Throw New NotImplementedException("procedure " & procedureId & " (ClusRandMeansDatabase) is not in this build")
+        End Sub
+    End Class
+
+    ''' <summary>Procedure 425.</summary>
+    Friend NotInheritable Class ClusRandPropsDatabase
+        Friend Sub RunReport(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
+            Throw New NotImplementedException("procedure " & procedureId & " (ClusRandPropsDatabase) is not in this build")
+        End Sub
+    End Class
+
+    ''' <summary>Procedure 426.</summary>
+    Friend NotInheritable Class ClusRandRatesDatabase
+        Friend Sub RunReport(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
+            Throw New NotImplementedException("procedure " & procedureId & " (ClusRandRatesDatabase) is not in this build")
+        End Sub
+    End Class
+
+    ''' <summary>Procedure 306: the class is here, its entry is not.</summary>
+    Partial Class MichaelisMenten
+        Friend Sub BuildPlots(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
+            Throw New NotImplementedException("procedure " & procedureId & " (MichaelisMenten) is not in this build")
+        End Sub
+    End Class
+
+    ''' <summary>Procedure 398: the class is here, its entry is not.</summary>
+    Partial Class CircularCorr
+        Friend Sub GenerateRoseReport(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
+            Throw New NotImplementedException("procedure " & procedureId & " (CircularCorr) is not in this build")
+        End Sub
+    End Class
+
+    ''' <summary>Procedure 401: the class is here, its entry is not.</summary>
+    Partial Class TwoMeansGSa
+        Friend Sub BuildDesignAndReport(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
+            Throw New NotImplementedException("procedure " & procedureId & " (TwoMeansGSa) is not in this build")
+        End Sub
+    End Class
+
+End Namespace
