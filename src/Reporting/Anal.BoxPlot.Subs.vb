@@ -4,7 +4,7 @@ Namespace Reporting
    Private _options As ModelResults.MRType
    Private _reportKind As Integer
    Private _currentRow As Integer
-   Private Parameters As ReportModel.VariableInfo()
+   Private Parameters As ReportTypes.CellRecord()
    Private BoxPlotInput As BoxPlot.BoxPlotInStructure
    Private BoxPlotCount As Integer
    Private _lastSectionIndex As Integer
@@ -32,7 +32,7 @@ Namespace Reporting
       For I = 0 To _lastSectionIndex
          ' Items run from 1 to ItemCount. Blank cells produce no plot.
          For J = 1 To _sections2(I).ItemCount
-            If (_sections2(I).Items(J).Kind = ReportModel2.CellKind.Blank) Then
+            If (_sections2(I).Items(J).Kind = CategoryModels.CellKind.Blank) Then
                Continue For
             End If
 
@@ -124,7 +124,7 @@ Namespace Reporting
       BoxPlotInput.SPL.NumRows = 0
       For I = 0 To _lastSectionIndex
          For J = 1 To _sections2(I).ItemCount
-            If (_sections2(I).Items(J).Kind = ReportModel2.CellKind.Blank) Then
+            If (_sections2(I).Items(J).Kind = CategoryModels.CellKind.Blank) Then
                Continue For
             End If
 
@@ -215,7 +215,7 @@ Namespace Reporting
       BoxPlotInput.SPL.Formtype = FENBEFEN.Enums._FormType.ErrorBarFrm2
       BoxPlotInput.SPL.NumRows = 0
       For J = 1 To _sections2(0).ItemCount
-         If (_sections2(0).Items(J).Kind = ReportModel2.CellKind.Blank) Then
+         If (_sections2(0).Items(J).Kind = CategoryModels.CellKind.Blank) Then
             Continue For
          End If
 

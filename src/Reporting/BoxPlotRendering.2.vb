@@ -16,7 +16,7 @@ Partial Module BoxPlotRendering
     ''' </summary>
     Public Sub DrawBoxPlot(ByRef BoxParm As BoxPlotInStructure, ByRef bp As BoxPlotStructure, ByRef Worker As System.ComponentModel.BackgroundWorker)
 
-        Dim DensityPoints(,) As ReportModel2.DensityPoint
+        Dim DensityPoints(,) As CategoryModels.DensityPoint
         Dim DensityTrace As DrawingTypes.DensityTraceType
         Dim Summaries() As DrawingTypes.FiveNumberSummaryType
         Dim ObjectIndex() As Integer

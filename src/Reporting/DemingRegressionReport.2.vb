@@ -5,7 +5,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
 
 	'Deming Regression and Correlation
 
-	Friend Sub RunAnalysis(ByRef VarNo As Integer, ByRef ColData() As ReportModel.VariableInfo, ByRef TheRow As FENBEFEN.PanelFrm)
+	Friend Sub RunAnalysis(ByRef VarNo As Integer, ByRef ColData() As ReportTypes.CellRecord, ByRef TheRow As FENBEFEN.PanelFrm)
 		
 		Dim VarNos() As Integer
 		ReportSettings.RulerCounter = 0

@@ -3,7 +3,7 @@ Option Explicit On
 Imports VB = Microsoft.VisualBasic
 Namespace Reporting
 Module DensityTraceMath
-    Public Sub ComputeDensityTrace(ByRef valueCount As Integer, ByRef values() As Double, ByRef sortIndex() As Integer, ByRef points() As ReportModel2.DensityPoint, ByRef trace As ScatterPlots.DensityTraceType, ByRef modeX As Double)
+    Public Sub ComputeDensityTrace(ByRef valueCount As Integer, ByRef values() As Double, ByRef sortIndex() As Integer, ByRef points() As CategoryModels.DensityPoint, ByRef trace As ScatterPlots.DensityTraceType, ByRef modeX As Double)
 
         ' PURPOSE OF ROUTINE   :DETERMINES DENSITY TRACES
         '

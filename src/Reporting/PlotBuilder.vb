@@ -43,7 +43,7 @@ Partial Friend NotInheritable Class PlotBuilder
 	Dim _plotGroups() As PlotGroup
 	Dim _outputRowId As Integer
 	Dim _metaFileCount As Integer
-	Dim _plotSpecs() As VariableInfo
+	Dim _plotSpecs() As ReportTypes.CellRecord
 	Dim _columnCursor As Integer
 	Dim _rowValues() As Object
 	Dim _forestSubType As _ForestSubType

@@ -3,7 +3,7 @@ Namespace Reporting
 ''' Records of the correlation, regression and fit analyses. Its types are always named through
 ''' the class, so they stay out of the namespace where other modules hold types of the same names.
 ''' </summary>
-Partial Public NotInheritable Class SectionVariable
+Partial Friend NotInheritable Class SectionVariable
 
     ''' <summary>
     ''' One response of a correlation table: the pair matrices and per-response results. The three

@@ -1,0 +1,324 @@
+Namespace Reporting
+''' <summary>
+''' Records of the plot, design and fit reports. A module, so the files that use them name them
+''' without a prefix.
+''' </summary>
+Partial Module ReportModel
+
+    ''' <summary>
+    ''' Settings of a meta-analysis plot report: the factors, group layout and formats.
+    ''' </summary>
+    <Serializable()> Public Structure AnalysisInput
+        Dim Channels As Integer
+        Dim Factors() As Factors.FactorType
+        Dim Format As String
+        Dim Group As Integer
+        Dim Index As Integer
+        Dim Labels() As String
+        Dim Mode As Integer
+        Dim Names() As String
+        Dim Note As String
+        Dim Order As Integer
+        Dim Path As String
+        Dim Precision As Integer
+        Dim Retries As Integer
+        Dim Rows As Integer
+        Dim Sizes() As Integer
+        Dim Start As Integer
+        Dim Tags() As String
+        Dim Title As String
+        Dim Width As Integer
+    End Structure
+
+    ''' <summary>
+    ''' Which residual column a Deming plot series shows; 0 is none.
+    ''' </summary>
+    Public Enum ColumnKind
+        None = 0
+        First = 1
+        Second = 2
+        Third = 3
+        Fourth = 4
+        Fifth = 5
+    End Enum
+
+    ''' <summary>
+    ''' One row of a fit or plot: its values, weight and diagnostics. The Poisson fits and the forest
+    ''' plot rows use different parts of it.
+    ''' </summary>
+    <Serializable()> Public Structure DataPoint
+        Dim Deviation As Double
+        Dim Dispersion As Double
+        Dim Flags As Integer
+        Dim Gamma As Double
+        Dim Gradient As Double
+        Dim High As Double
+        Dim Ids() As Integer
+        Dim Index As Integer
+        Dim Leverage As Double
+        Dim Low As Double
+        Dim Mean As Double
+        Dim Probe As Integer
+        Dim Quality As Integer
+        Dim Rank As Integer
+        Dim Scale As Double
+        Dim Sequence As String
+        Dim Shrinkage As Double
+        Dim Steps As Integer
+        Dim Targets() As Double
+        Dim Tolerance As Double
+        Dim Values2() As Double
+        Dim Weight As Double
+    End Structure
+
+    ''' <summary>
+    ''' Settings of the density traces of a box plot, like HistoParmsStructure for its histograms.
+    ''' </summary>
+    <Serializable()> Public Structure DensityParmsStructure : Implements ICloneable
+        Dim Active As Integer
+        Dim Border As ScatterPlots.LineType
+        Dim Fill As ScatterPlots.FillGroupsStructure
+        Dim IntWidthMethod As Integer
+        Dim IntWidthPctRange As Double
+        Dim NumCalcPoints As Integer
+        Dim PercentWidth As Integer
+        Dim Shape As Integer
+        Dim ShowBorder As Integer
+        Dim ShowDensity As Integer
+        Dim ShowFill As Integer
+        Dim SmoothMethod As Integer
+        Dim Version As Integer
+
+        Friend Function Clone() As Object Implements System.ICloneable.Clone
+            Dim copy As DensityParmsStructure = Me
+            copy.Border = CType(Border.Clone, ScatterPlots.LineType)
+            copy.Fill = CType(Fill.Clone, ScatterPlots.FillGroupsStructure)
+            Return copy
+        End Function
+    End Structure
+
+    ''' <summary>
+    ''' An estimate with its standard error and limits.
+    ''' </summary>
+    <Serializable()> Public Structure FitLimits
+        Dim Lower As Double
+        Dim SE As Double
+        Dim Upper As Double
+        Dim Value As Double
+    End Structure
+
+    ''' <summary>
+    ''' One term of a two-term fit.
+    ''' </summary>
+    <Serializable()> Public Structure FitTerm
+        Dim Estimate As Double
+        Dim Id As Integer
+        Dim StdError As Double
+    End Structure
+
+    ''' <summary>
+    ''' A two-term fit of a plot group.
+    ''' </summary>
+    <Serializable()> Public Structure FitResult
+        Dim Combined As Double
+        Dim Estimate As Double
+        Dim FirstTerm As FitTerm
+        Dim SecondTerm As FitTerm
+        Dim StdError As Double
+        Dim TransX As FitLimits
+        Dim TransY As FitLimits
+    End Structure
+
+    ''' <summary>
+    ''' State of an optimal design search: the model, the candidate set and the blocks.
+    ''' </summary>
+    <Serializable()> Public Structure ModelState
+        Dim AdditionCount As Integer
+        Dim BlockSizes() As Integer
+        Dim CandidatesPerBlock As Integer
+        Dim Combinations(,) As Integer
+        Dim DeletionCount As Integer
+        Dim Determinants() As Double
+        Dim ErrorMessage As String
+        Dim Factors() As FactorEntry
+        Dim GenerateCandidates As Integer
+        Dim Intercept As Integer
+        Dim MaxOrder As Integer
+        Dim NumBlocks As Integer
+        Dim NumCandidates As Integer
+        Dim NumCombinations As Integer
+        Dim NumFactors As Integer
+        Dim NumForced As Integer
+        Dim NumForcedBlocks As Integer
+        Dim NumInputCandidates As Integer
+        Dim NumInputRows As Integer
+        Dim NumParameters As Integer
+        Dim NumRuns As Integer
+        Dim NumScaledFactors As Integer
+        Dim NumStarts As Integer
+        Dim NumTerms As Integer
+        Dim Terms() As TermEntry
+
+        ''' <summary>
+        ''' One factor of the model: its name, whether it is categorical (Count 1) and its number of
+        ''' levels or highest power (Index).
+        ''' </summary>
+        Public Structure FactorEntry
+            Dim Count As Integer
+            Dim Index As Integer
+            Dim Name As String
+        End Structure
+
+        ''' <summary>
+        ''' One model term: its text, the number of factors in it (Version) and their numbers and names.
+        ''' </summary>
+        Public Structure TermEntry
+            Dim ColumnNames() As String
+            Dim Title As String
+            Dim Version As Integer
+            Dim Widths() As Integer
+        End Structure
+    End Structure
+
+    ''' <summary>
+    ''' Which column a Deming plot series is drawn over.
+    ''' </summary>
+    Public Enum PlotAxis
+        Zero = 0
+        One = 1
+        Two = 2
+        Three = 3
+        Four = 4
+        Five = 5
+    End Enum
+
+    ''' <summary>
+    ''' One group of a meta-analysis or microarray plot: its limits, fit and spot values.
+    ''' </summary>
+    <Serializable()> Public Structure PlotGroup
+        Dim Calibration As CalibrationFit
+        Dim Code As Integer
+        Dim Controls() As SpotValues
+        Dim Deviation As Double
+        Dim Fit As FitResult
+        Dim LowerLimits() As FitLimits
+        Dim Negatives() As SpotValues
+        Dim Probe As String
+        Dim Quality As Integer
+        Dim Sequence As String
+        Dim Spots() As SpotValues
+        Dim Status As Integer
+        Dim UpperLimits() As FitLimits
+        Dim Values() As Double
+    End Structure
+
+    ''' <summary>
+    ''' Size and correlation of a calibration.
+    ''' </summary>
+    <Serializable()> Public Structure CalibrationFit
+        Dim Nobs As Double
+        Dim R As Double
+    End Structure
+
+    ''' <summary>
+    ''' Intensity, background and noise of one spot.
+    ''' </summary>
+    <Serializable()> Public Structure SpotValues
+        Dim Background As Double
+        Dim Intensity As Double
+        Dim Noise As Double
+    End Structure
+
+    ''' <summary>
+    ''' How much a proportion interval report prints.
+    ''' </summary>
+    Public Enum PrintMode
+        Extended = 1
+    End Enum
+
+    ''' <summary>
+    ''' Reads and writes a plain value file, one value to a line. Numbers are written in invariant
+    ''' form, enumerations as their numbers, so the Read methods give back what Write stored.
+    ''' </summary>
+    Public Class FileListReader
+        Private _reader As IO.StreamReader
+        Private _writer As IO.StreamWriter
+
+        ''' <summary>True while a file is open.</summary>
+        Public ReadOnly Property Installed As Boolean
+            Get
+                Return _reader IsNot Nothing OrElse _writer IsNot Nothing
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Opens fileName for reading or writing; with append set, writing adds to the end. Returns
+        ''' False when the file cannot be opened.
+        ''' </summary>
+        Public Function Open(ByVal mode As FileHelper.FileMode, ByVal fileName As String, ByVal append As Boolean) As Boolean
+            Close()
+            Try
+                If mode = FileHelper.FileMode.Input Then
+                    _reader = New IO.StreamReader(fileName, Text.Encoding.UTF8)
+                Else
+                    _writer = New IO.StreamWriter(fileName, append, Text.Encoding.UTF8)
+                End If
+                Return True
+            Catch ex As Exception
+                Return False
+            End Try
+        End Function
+
+        ''' <summary>Closes the open file, if any. Returns False when nothing was open.</summary>
+        Public Function Close() As Boolean
+            Dim wasOpen As Boolean = Installed
+            If _reader IsNot Nothing Then _reader.Dispose()
+            If _writer IsNot Nothing Then _writer.Dispose()
+            _reader = Nothing
+            _writer = Nothing
+            Return wasOpen
+        End Function
+
+        Public Sub Write(ByVal value As Object)
+            If value Is Nothing Then
+                _writer.WriteLine("")
+            ElseIf TypeOf value Is [Enum] Then
+                _writer.WriteLine(Convert.ToInt64(value).ToString(Globalization.CultureInfo.InvariantCulture))
+            Else
+                _writer.WriteLine(Convert.ToString(value, Globalization.CultureInfo.InvariantCulture))
+            End If
+        End Sub
+
+        Public Sub WriteValue(ByVal value As Object)
+            Write(value)
+        End Sub
+
+        ''' <summary>The next line; an empty string at the end of the file.</summary>
+        Public Function ReadString() As String
+            Dim line As String = _reader.ReadLine()
+            Return If(line, "")
+        End Function
+
+        Public Function ReadInteger() As Integer
+            Return Integer.Parse(ReadString(), Globalization.CultureInfo.InvariantCulture)
+        End Function
+
+        Public Function ReadBoolean() As Boolean
+            Return Boolean.Parse(ReadString())
+        End Function
+    End Class
+
+    ''' <summary>
+    ''' Reads model terms from the specification text of a regression or design search.
+    ''' </summary>
+    Partial Public Class StringScanner
+    End Class
+
+    ''' <summary>
+    ''' Undo entry for a change of the filter selection of a variable.
+    ''' </summary>
+    Partial Public Class ViewportUndo
+    End Class
+
+End Module
+End Namespace
