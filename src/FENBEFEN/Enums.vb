@@ -487,7 +487,7 @@ Partial Public Module Enums
     ''' One segment of a percentile plot: whether it is drawn, its upper percentile, the percentile of
     ''' the next drawn segment below it, the quantiles of both per group and its fill.
     ''' </summary>
-    <Serializable()> Public Structure PTileSegmentStructure
+    <Serializable()> Friend Structure PTileSegmentStructure
         Dim Active As Integer
         Dim FillGroups As Reporting.ScatterPlots.FillGroupsStructure
         Dim LowerBoundary As Double
