@@ -223,7 +223,7 @@ Namespace FENBEFEN
                 If FilterEngine.IsRowAllowed(Row) Then
                     CellWriter.ReadRecord(Row, CVarNo, VariableInfos, RawValues, SkipFlag)
                     If SkipFlag < CVarNo Then
-                        If Not VariableInfos(ColVarNo).IsMissing() Then
+                        If Not VariableInfos(ColVarNo).IsMissing Then
                             YLabel = StringTable.GetString(180486)
 
                             Select Case YLabel
@@ -240,7 +240,7 @@ Namespace FENBEFEN
                                     HiEff = 1
                                     For I = 1 To NumVar
                                         ' A missing demand value is entered as 0.
-                                        If Not VariableInfos(I).IsMissing() Then
+                                        If Not VariableInfos(I).IsMissing Then
                                             A(0, I) = RawValues(VariableInfos(I).VarNo)
                                             SumB = SumB + A(0, I)
                                         Else
@@ -259,7 +259,7 @@ Namespace FENBEFEN
                                     End If
                                     ThisRow = ThisRow + 1
                                     For I = 1 To NumVar
-                                        If Not VariableInfos(I).IsMissing() Then
+                                        If Not VariableInfos(I).IsMissing Then
                                             ' A missing cost is entered as 0, so the solver treats
                                             ' that cell as contributing nothing to the objective.
                                             A(ThisRow, I) = RawValues(VariableInfos(I).VarNo)
@@ -272,7 +272,7 @@ Namespace FENBEFEN
                                     SumS = SumS + 1
 
                                     If RowEffectNo > 0 Then
-                                        If Not VariableInfos(RowVarNo).IsMissing() Then
+                                        If Not VariableInfos(RowVarNo).IsMissing Then
                                             CaseLabels(ThisRow) = CStr(RawValues(RowEffectNo))
                                         Else
                                             ' The fallback label uses the worksheet row number,

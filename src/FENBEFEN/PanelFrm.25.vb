@@ -105,7 +105,7 @@ Partial Public NotInheritable Class PanelFrm
 				With ControlDefs(_visibleFieldIndexes(_sortedOrder(DataIndex)))
 					' PageIndex is zero-based while PanelNum is one-based.
 					If .PageIndex = PanelNum - 1 AndAlso (.Visible = 1 And .Hidden = 0 And .FieldCount > 0) Then
-						Select Case .ControlType(1)
+						Select Case .Kinds(1)
 							Case 0
 								UpdateFlag = True
 								TempSettingValue = CStr(CType(Combobox1(_visibleFieldIndexes(_sortedOrder(DataIndex))), System.Windows.Forms.ComboBox).SelectedItem)
@@ -169,7 +169,7 @@ Partial Public NotInheritable Class PanelFrm
 						
 						' Entries with an empty caption are dropped, headings included.
 						If UpdateFlag And .Caption <> "" Then
-							If .ControlType(1) = 12 Then
+							If .Kinds(1) = 12 Then
 								' A blank row (type 28) goes before a heading only after other
 								' entries. Headings that follow each other stay together.
 								If ProcSettings.Page(PanelNum).NumSettings > 0 And LastType <> Enums._ButtonType.HeadingPanel_36 And LastType <> Enums._ButtonType.SubHeadingPanel_26 Then
@@ -206,7 +206,7 @@ Partial Public NotInheritable Class PanelFrm
 								ProcSettings.Page(PanelNum).Type(ProcSettings.Page(PanelNum).NumSettings) = ButtonLevel
 							' The value holds the serialised grid. ControlIndex is kept so that
 							' 287 can find its cell range.
-							ElseIf .ControlType(1) = 18 Then
+							ElseIf .Kinds(1) = 18 Then
 								ProcSettings.Page(PanelNum).NumSettings += 1
 								ProcSettings.Page(PanelNum).Label(ProcSettings.Page(PanelNum).NumSettings) = .Caption
 								ProcSettings.Page(PanelNum).Value(ProcSettings.Page(PanelNum).NumSettings) = TempSettingValue

@@ -203,7 +203,7 @@ Partial Public NotInheritable Class PanelFrm
                             ' on before the calculation.
                             If LastButtonType = Enums._ButtonType.VertSpacer_28 Then
                                 ButtonCalc.ShowBorders = True
-                                ObjTop = ButtonCalc.CalculateWidth(LastButtonType, 0, CInt(.VarValue), 0, False)
+                                ObjTop = ButtonCalc.CalculateWidth(LastButtonType, 0, CInt(.VarValue(0)), 0, False)
                             Else
                                 ObjTop = ButtonCalc.CalculateWidth(LastButtonType, 0, 0, .CallingVariableName, True)
                             End If
