@@ -25,7 +25,7 @@ Friend NotInheritable Class ClipboardUndoAction
 	Private _sheet As SheetView 'spread sheet reference
 	Private _lastRangeIndex As Integer ' index of the last selection block
 	Friend _selectedRanges() As CellRange ' array of ranges in a selection
-	Private _activeCell As Cell ' active cell
+	Private _activeCell As FarPoint.Win.Spread.Cell ' active cell
 
     Private _isDataSheet As Boolean  'true when the cut is made in the data sheet
 	

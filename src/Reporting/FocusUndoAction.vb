@@ -29,7 +29,7 @@ Friend NotInheritable Class FocusUndoAction
     ''' </summary>
     Friend SelectedRanges() As FarPoint.Win.Spread.Model.CellRange
 
-    Private _activeCell As Cell ' active cell
+    Private _activeCell As FarPoint.Win.Spread.Cell ' active cell
 
     Private _isDataSheet As Boolean  'true when the clear is made in the data sheet
 
