@@ -122,7 +122,8 @@ Namespace TXTextControl
                 Place(New List(Of LayoutLine) From {empty})
             End If
             For p As Integer = 1 To _page
-                Dim first As LayoutLine = _result.Lines.Find(Function(l) l.Page >= p)
+                Dim page As Integer = p
+                Dim first As LayoutLine = _result.Lines.Find(Function(l) l.Page >= page)
                 Dim start As Integer = If(first Is Nothing, n, first.Start)
                 _result.Pages.Add(New Page(start + 1, 0))
             Next

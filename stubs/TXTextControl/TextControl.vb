@@ -32,7 +32,7 @@ Namespace TXTextControl
         Public Event Zoomed As EventHandler
         Public Event InputPositionChanged As EventHandler
         Public Event PageFormatChanged As EventHandler
-        Public Event VScroll As EventHandler
+        Public Shadows Event VScroll As EventHandler
         Public Event ImageRightClicked As EventHandler(Of ImageEventArgs)
         Public Event ImageDoubleClicked As EventHandler(Of ImageEventArgs)
 
@@ -183,7 +183,7 @@ Namespace TXTextControl
         End Property
 
         ''' <summary>Screen pixels per twip.</summary>
-        Private ReadOnly Property Scale As Single
+        Private ReadOnly Property PixelsPerTwip As Single
             Get
                 Return _zoom / 100.0F * ScreenDpi / 1440.0F
             End Get
@@ -191,18 +191,18 @@ Namespace TXTextControl
 
         Private Sub UpdateScrollSize()
             If _layout Is Nothing Then Return
-            Dim size As New Size(CInt(_layout.PageWidth * Scale) + 20, CInt(_layout.Pages.Count * _layout.Stride * Scale) + 20)
+            Dim size As New Size(CInt(_layout.PageWidth * PixelsPerTwip) + 20, CInt(_layout.Pages.Count * _layout.Stride * PixelsPerTwip) + 20)
             If AutoScrollMinSize <> size Then AutoScrollMinSize = size
         End Sub
 
         ''' <summary>Top left corner of the view, in twips.</summary>
         Public Property ScrollLocation As Point
             Get
-                Return New Point(CInt(-AutoScrollPosition.X / Scale), CInt(-AutoScrollPosition.Y / Scale))
+                Return New Point(CInt(-AutoScrollPosition.X / PixelsPerTwip), CInt(-AutoScrollPosition.Y / PixelsPerTwip))
             End Get
             Set(value As Point)
                 EnsureLayout()
-                AutoScrollPosition = New Point(CInt(Math.Max(0, value.X) * Scale), CInt(Math.Max(0, value.Y) * Scale))
+                AutoScrollPosition = New Point(CInt(Math.Max(0, value.X) * PixelsPerTwip), CInt(Math.Max(0, value.Y) * PixelsPerTwip))
                 Invalidate()
                 RaiseEvent VScroll(Me, EventArgs.Empty)
             End Set
@@ -561,11 +561,11 @@ Namespace TXTextControl
             Dim pageView As Boolean = _viewMode <> ViewMode.Normal
             g.Clear(If(pageView, Color.Gainsboro, BackColor))
             g.TranslateTransform(AutoScrollPosition.X, AutoScrollPosition.Y)
-            g.ScaleTransform(Scale, Scale)
-            Dim top As Integer = CInt(-AutoScrollPosition.Y / Scale)
-            Dim bottom As Integer = top + CInt(ClientSize.Height / Scale) + 1
+            g.ScaleTransform(PixelsPerTwip, PixelsPerTwip)
+            Dim top As Integer = CInt(-AutoScrollPosition.Y / PixelsPerTwip)
+            Dim bottom As Integer = top + CInt(ClientSize.Height / PixelsPerTwip) + 1
             If pageView Then
-                Using border As New Pen(Color.Gray, 1 / Scale)
+                Using border As New Pen(Color.Gray, 1 / PixelsPerTwip)
                     For p As Integer = Math.Max(1, top \ lay.Stride + 1) To Math.Min(lay.Pages.Count, bottom \ lay.Stride + 1)
                         Dim y As Integer = (p - 1) * lay.Stride
                         g.FillRectangle(Brushes.White, 0, y, lay.PageWidth, lay.PageHeight)
@@ -693,8 +693,8 @@ Namespace TXTextControl
         ''' <summary>The text position nearest to a point of the control.</summary>
         Private Function PositionAt(client As Point) As Integer
             Dim lay As LayoutResult = EnsureLayout()
-            Dim x As Integer = CInt((client.X - AutoScrollPosition.X) / Scale)
-            Dim y As Integer = CInt((client.Y - AutoScrollPosition.Y) / Scale)
+            Dim x As Integer = CInt((client.X - AutoScrollPosition.X) / PixelsPerTwip)
+            Dim y As Integer = CInt((client.Y - AutoScrollPosition.Y) / PixelsPerTwip)
             Dim best As LayoutLine = lay.Lines(0)
             Dim bestDistance As Long = Long.MaxValue
             For Each line As LayoutLine In lay.Lines
@@ -724,7 +724,7 @@ Namespace TXTextControl
         ''' <summary>Position of the picture under a point, or -1.</summary>
         Private Function ImageAt(client As Point) As Integer
             Dim p As Integer = PositionAt(client)
-            Dim x As Integer = CInt((client.X - AutoScrollPosition.X) / Scale)
+            Dim x As Integer = CInt((client.X - AutoScrollPosition.X) / PixelsPerTwip)
             For Each i As Integer In New Integer() {p, p - 1}
                 If i >= 0 AndAlso i < Body.Count AndAlso TypeOf Body.Glyphs(i).Obj Is Image Then
                     Dim line As LayoutLine = LineOf(i)
@@ -745,9 +745,9 @@ Namespace TXTextControl
             Dim line As LayoutLine = LineOf(Body.Caret)
             Dim loc As Point = LocationOf(Body.Caret)
             Dim view As Point = New Point(-AutoScrollPosition.X, -AutoScrollPosition.Y)
-            Dim x As Integer = CInt(loc.X * Scale)
-            Dim y As Integer = CInt(line.Y * Scale)
-            Dim h As Integer = CInt(line.Height * Scale)
+            Dim x As Integer = CInt(loc.X * PixelsPerTwip)
+            Dim y As Integer = CInt(line.Y * PixelsPerTwip)
+            Dim h As Integer = CInt(line.Height * PixelsPerTwip)
             If y < view.Y Then view.Y = y
             If y + h > view.Y + ClientSize.Height Then view.Y = y + h - ClientSize.Height
             If x < view.X Then view.X = Math.Max(0, x - 20)
@@ -847,7 +847,7 @@ Namespace TXTextControl
                 Case Keys.Up, Keys.Down, Keys.PageUp, Keys.PageDown
                     Dim lay As LayoutResult = EnsureLayout()
                     Dim steps As Integer = 1
-                    If e.KeyCode = Keys.PageUp OrElse e.KeyCode = Keys.PageDown Then steps = Math.Max(1, CInt(ClientSize.Height / Scale / Math.Max(1, LineOf(caret).Height)))
+                    If e.KeyCode = Keys.PageUp OrElse e.KeyCode = Keys.PageDown Then steps = Math.Max(1, CInt(ClientSize.Height / PixelsPerTwip / Math.Max(1, LineOf(caret).Height)))
                     If e.KeyCode = Keys.Up OrElse e.KeyCode = Keys.PageUp Then steps = -steps
                     Dim target As Integer = Math.Max(0, Math.Min(lay.Lines.Count - 1, lay.LineIndexAt(caret) + steps))
                     MoveCaret(PositionInLine(lay.Lines(target), LocationOf(caret).X), e.Shift)
