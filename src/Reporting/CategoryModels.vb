@@ -1,0 +1,1859 @@
+Namespace Reporting
+Partial Module CategoryModels
+
+    <Serializable()> Structure AdjustedPairType
+    End Structure
+
+    Public Enum AdjustmentMethod
+        Standard = 0
+        TukeyKramer = 1
+        Bonferroni = 2
+        Scheffe = 3
+        Sidak = 4
+    End Enum
+
+    <Serializable()> Structure AlphaSettingType
+        Dim Alpha As Double
+    End Structure
+
+    Public Enum BlockKind
+        None = 0
+        Standard = 1
+        Unadjusted_Means = 2
+        Bonferroni = 3
+        Dunnett = 4
+    End Enum
+
+    <Serializable()> Structure CategoryLevelType : Implements ICloneable
+        Dim MT As LSMeanType
+
+        Friend Function Clone() As Object Implements System.ICloneable.Clone
+            Dim c As CategoryLevelType = Me
+            c.MT = CType(MT.Clone, LSMeanType)
+            Return c
+        End Function
+    End Structure
+
+    Public Enum CellKind
+        Blank = 0
+        MainEffect = 1
+        Interaction = 2
+        ColCat = 3
+        ct_y = 4
+        ct_yx = 5
+    End Enum
+
+    <Serializable()> Structure ComparisonCellType : Implements ICloneable
+        Dim Level As Double
+        Dim Result As LSMeanType
+
+        Friend Function Clone() As Object Implements System.ICloneable.Clone
+            Dim c As ComparisonCellType = Me
+            c.Result = CType(Result.Clone, LSMeanType)
+            Return c
+        End Function
+    End Structure
+
+    <Serializable()> Structure ComparisonRowType : Implements ICloneable
+        Dim AdjustedStats As LSMeanType
+        Dim CI As LSMeanType
+        Dim Stats As LSMeanType
+
+        Friend Function Clone() As Object Implements System.ICloneable.Clone
+            Dim c As ComparisonRowType = Me
+            c.AdjustedStats = CType(AdjustedStats.Clone, LSMeanType)
+            c.CI = CType(CI.Clone, LSMeanType)
+            c.Stats = CType(Stats.Clone, LSMeanType)
+            Return c
+        End Function
+    End Structure
+
+    <Serializable()> Structure ComparisonSet : Implements ICloneable
+        Dim CellCount As Integer
+        Dim Cells() As ComparisonCellType
+        Dim Contrast As ContrastSetType
+        Dim ControlIndex() As Integer
+        Dim CtrlDiff As AdjustedPairType
+        Dim Kind As CellKind
+        Dim LenCI As Integer
+        Dim LSDiff As AdjustedPairType
+        Dim MeanValues As MeanValuesType
+        Dim Name As String
+        Dim NCtrlDiff As Double
+        Dim NLSDiff As Double
+        Dim NumCols As Double
+        Dim NumContrast As Double
+        Dim NumText As String
+        Dim RowCount As Double
+        Dim Rows() As ComparisonRowType
+        Dim TermCase As CellKind
+        Dim Title As String
+        Dim VarId() As Integer
+        Dim VarNos() As Double
+
+        Friend Function Clone() As Object Implements System.ICloneable.Clone
+            Dim c As ComparisonSet = Me
+            If Cells IsNot Nothing Then
+                c.Cells = CType(Cells.Clone, ComparisonCellType())
+                For i As Integer = 0 To Cells.Length - 1
+                    c.Cells(i) = CType(Cells(i).Clone, ComparisonCellType)
+                Next
+            End If
+            If ControlIndex IsNot Nothing Then c.ControlIndex = CType(ControlIndex.Clone, Integer())
+            If Rows IsNot Nothing Then
+                c.Rows = CType(Rows.Clone, ComparisonRowType())
+                For i As Integer = 0 To Rows.Length - 1
+                    c.Rows(i) = CType(Rows(i).Clone, ComparisonRowType)
+                Next
+            End If
+            If VarId IsNot Nothing Then c.VarId = CType(VarId.Clone, Integer())
+            If VarNos IsNot Nothing Then c.VarNos = CType(VarNos.Clone, Double())
+            Return c
+        End Function
+    End Structure
+
+    <Serializable()> Structure CompStructureType
+        Dim CompStrucbb As LSMeanType
+    End Structure
+
+    <Serializable()> Structure CompType
+        Dim ArrayType As CellKind
+        Dim CompName As String
+        Dim NumStrucLists As Integer
+        Dim Strucaa() As CompStructureType
+    End Structure
+
+    <Serializable()> Structure ConfidenceSettingsType
+        Dim Alpha As Integer
+        Dim ConfLevel As Integer
+    End Structure
+
+    <Serializable()> Structure ContrastSetType
+    End Structure
+
+    <Serializable()> Structure CountPairType
+        Dim FirstCount As Integer
+        Dim SecondCount As Integer
+    End Structure
+
+    <Serializable()> Structure DecimalOptionsType
+        Dim Alpha As Double
+        Dim nDecimals As Integer
+    End Structure
+
+    <Serializable()> Structure DensityPoint
+        Dim Y As Double
+    End Structure
+
+    <Serializable()> Structure DesignInputType
+        Dim Alpha As Integer
+        Dim p1hatcc As Double
+        Dim p1hatex As Double
+        Dim p1hatnc As Double
+        Dim p1hatno As Double
+    End Structure
+
+    <Serializable()> Structure DetailLevelType
+        Dim Factor() As FactorLevelType
+        Dim NumFactors As Integer
+        Dim SubHead As CellKind
+        Dim Variable As Double
+    End Structure
+
+    <Serializable()> Structure ExactTestResultType
+        Dim Estimate1 As Integer
+        Dim Estimate2 As Integer
+        Dim ProbBoth As Double
+        Dim ProbLower As Double
+        Dim ProbUpper As Double
+        Dim Status As Integer
+    End Structure
+
+    <Serializable()> Structure FactorLevelType
+        Dim Stats As LSMeanType
+        Dim Value As Double
+    End Structure
+
+    <Serializable()> Structure GeoMeanRatioLimitsType
+        Dim XBarL As Integer
+        Dim XBarU As Integer
+    End Structure
+
+    <Serializable()> Structure GridParameters
+        Dim BestFitness As Double
+        Dim BestIndex As Integer
+        Dim BestPoint As Double
+        Dim BlendFactor As Double
+        Dim Fitness() As Double
+        Dim Iteration As Integer
+        Dim LowerBound As Double
+        Dim MaxIterations As Integer
+        Dim Maxptail As Double
+        Dim Maxyield As Double
+        Dim MutationThreshold As Double
+        Dim NumNodes As Integer
+        Dim P() As Double
+        Dim PointCount As Integer
+        Dim Points() As Double
+        Dim SearchSpread As Double
+        Dim UpperBound As Double
+        Dim Y() As Double
+        Dim yHi As Double
+        Dim yLo As Double
+    End Structure
+
+    <Serializable()> Structure HypothesisRowType
+        Dim c0006bcc391eef26445ef58c235fbf2e0 As Integer
+        Dim c2cc7103d59b7f98b50c889bb99eb3998 As Integer
+        Dim c5a568cbe159aafb46b1913baf0574b44 As Double
+        Dim c61e6b93fd1192f21ae3f039a08c1e3c7 As Integer
+        Dim c6d0904ec9e67cbc4d86e4546c4a588bf As Integer
+        Dim c80d8d5c09217a0777a2aea8333b31000 As Integer
+        Dim cbecb62b07884bee5271475adb21e7cc7 As Double
+        Dim cdefd5d64f0fb4482c0bfc0f41283fdf1 As Integer
+        Dim ce00ee8455c140746115b80825a0023ac As Double
+    End Structure
+
+    <Serializable()> Structure InputRecordType
+        Dim Count1 As Double
+        Dim Count11 As Double
+        Dim Count12 As Double
+        Dim Count2 As Double
+        Dim Count21 As Double
+        Dim Count22 As Double
+        Dim EffectiveAlpha As Double
+        Dim GrandTotal As Double
+        Dim Kappa As Double
+        Dim LowerCount As Integer
+        Dim MaxN As Integer
+        Dim N11 As Double
+        Dim N12 As Double
+        Dim N21 As Double
+        Dim N22 As Double
+        Dim nn As Integer
+        Dim NumDiff As Integer
+        Dim Other1 As Double
+        Dim Other2 As Double
+        Dim p1hatcc As Double
+        Dim p1hatex As Double
+        Dim p1hatnc As Double
+        Dim p1hatno As Double
+        Dim Psi As Integer
+        Dim Row1Total As Double
+        Dim Row2Total As Double
+        Dim Total As Double
+        Dim Total1 As Double
+        Dim Total2 As Double
+        Dim UpperCount As Integer
+        Dim vSampleFreq1 As Double
+        Dim vSampleFreq2 As Double
+        Dim vSampleProp1 As Double
+        Dim vSampleProp2 As Double
+    End Structure
+
+    <Serializable()> Structure IntervalOptionType
+        Dim Active As Double
+        Dim CI As Double
+    End Structure
+
+    <Serializable()> Structure ItemGroupType
+        Dim Stats As LSMeanType
+    End Structure
+
+    <Serializable()> Structure LevelRowsType
+        Dim FacName As String
+        Dim NumTRows As Double
+        Dim TRows() As LevelRowType
+    End Structure
+
+    <Serializable()> Structure LevelRowType
+        Dim Mean As LSMeanType
+        Dim StdDev As LSMeanType
+    End Structure
+
+    <Serializable()> Structure LinTestType : Implements ICloneable
+        Dim Ls As LsLabelType
+
+        Friend Function Clone() As Object Implements System.ICloneable.Clone
+            Dim c As LinTestType = Me
+            Return c
+        End Function
+    End Structure
+
+    <Serializable()> Structure LsLabelType
+        Dim Label As String
+    End Structure
+
+    <Serializable()> Structure LSMeanType : Implements ICloneable
+        Dim DenDF As Double
+        Dim Label As String
+        Dim LCL As Double
+        Dim Ls As LsLabelType
+        Dim Mean As Double
+        Dim ProbLevel As Double
+        Dim SE As Double
+        Dim T As Double
+        Dim UCL As Double
+
+        Friend Function Clone() As Object Implements System.ICloneable.Clone
+            Dim c As LSMeanType = Me
+            Return c
+        End Function
+    End Structure
+
+    <Serializable()> Structure MdlModelType : Implements ICloneable
+        Dim Cat() As MLCatType
+        Dim CatVarIdUsed() As Integer
+        Dim CVars() As Factors.FactorType
+        Dim df() As MLDFType
+        Dim FName As String
+        Dim FormError As String
+        Dim FPos As Integer
+        Dim FVarNo As Double
+        Dim FVars() As Factors.FactorType
+        Dim InModel As String
+        Dim Intercept As Double
+        Dim MaxColumnUsed As Integer
+        Dim MaxOrder As Integer
+        Dim MyType As Integer
+        Dim NoInt As Double
+        Dim NumCatVarIdUsed As Integer
+        Dim NumCXVars As Integer
+        Dim NumFreqs As Integer
+        Dim NumNXVars As Integer
+        Dim NumTerms As Double
+        Dim NumTVars As Integer
+        Dim NumVars As Integer
+        Dim NumXs As Double
+        Dim NumXVars As Integer
+        Dim NumYVars As Integer
+        Dim OutModel As String
+        Dim Terms() As MLTermType
+        Dim TName As String
+        Dim TPos As Integer
+        Dim TVarNo As Double
+        Dim TVars() As Factors.FactorType
+        Dim VariableNames As Integer
+        Dim Vars() As Factors.FactorType
+        Dim VLab() As String
+        Dim Vt() As Double
+        Dim XLab() As String
+        Dim XLab1() As String
+        Dim XLab2() As String
+        Dim XVars() As Factors.FactorType
+        Dim YName As String
+        Dim YPos As Integer
+        Dim YVarNo As Double
+        Dim YVars() As Factors.FactorType
+
+        Friend Function Clone() As Object Implements System.ICloneable.Clone
+            Dim c As MdlModelType = Me
+            If Cat IsNot Nothing Then
+                c.Cat = CType(Cat.Clone, MLCatType())
+                For i As Integer = 0 To Cat.Length - 1
+                    c.Cat(i) = CType(Cat(i).Clone, MLCatType)
+                Next
+            End If
+            If CatVarIdUsed IsNot Nothing Then c.CatVarIdUsed = CType(CatVarIdUsed.Clone, Integer())
+            If CVars IsNot Nothing Then c.CVars = CType(CVars.Clone, Factors.FactorType())
+            If df IsNot Nothing Then
+                c.df = CType(df.Clone, MLDFType())
+                For i As Integer = 0 To df.Length - 1
+                    c.df(i) = CType(df(i).Clone, MLDFType)
+                Next
+            End If
+            If FVars IsNot Nothing Then c.FVars = CType(FVars.Clone, Factors.FactorType())
+            If Terms IsNot Nothing Then
+                c.Terms = CType(Terms.Clone, MLTermType())
+                For i As Integer = 0 To Terms.Length - 1
+                    c.Terms(i) = CType(Terms(i).Clone, MLTermType)
+                Next
+            End If
+            If TVars IsNot Nothing Then c.TVars = CType(TVars.Clone, Factors.FactorType())
+            If Vars IsNot Nothing Then c.Vars = CType(Vars.Clone, Factors.FactorType())
+            If VLab IsNot Nothing Then c.VLab = CType(VLab.Clone, String())
+            If Vt IsNot Nothing Then c.Vt = CType(Vt.Clone, Double())
+            If XLab IsNot Nothing Then c.XLab = CType(XLab.Clone, String())
+            If XLab1 IsNot Nothing Then c.XLab1 = CType(XLab1.Clone, String())
+            If XLab2 IsNot Nothing Then c.XLab2 = CType(XLab2.Clone, String())
+            If XVars IsNot Nothing Then c.XVars = CType(XVars.Clone, Factors.FactorType())
+            If YVars IsNot Nothing Then c.YVars = CType(YVars.Clone, Factors.FactorType())
+            Return c
+        End Function
+    End Structure
+
+    <Serializable()> Structure MeanValuesType
+    End Structure
+
+    <Serializable()> Structure MinMaxType : Implements ICloneable
+        Dim Init As Integer
+        Dim Max As Double
+        Dim Min As Double
+        Dim Range As Double
+
+        Friend Function Clone() As Object Implements System.ICloneable.Clone
+            Dim c As MinMaxType = Me
+            Return c
+        End Function
+    End Structure
+
+    <Serializable()> Structure MLCatType : Implements ICloneable
+        Dim C() As CategoryLevelType
+        Dim CI() As Integer
+        Dim CIS() As Double
+        Dim NumC As Integer
+        Dim RefIndex As Integer
+        Dim [Type] As CellKind
+        Dim VLab As String
+
+        Friend Function Clone() As Object Implements System.ICloneable.Clone
+            Dim c As MLCatType = Me
+            If C IsNot Nothing Then
+                c.C = CType(C.Clone, CategoryLevelType())
+                For i As Integer = 0 To C.Length - 1
+                    c.C(i) = CType(C(i).Clone, CategoryLevelType)
+                Next
+            End If
+            If CI IsNot Nothing Then c.CI = CType(CI.Clone, Integer())
+            If CIS IsNot Nothing Then c.CIS = CType(CIS.Clone, Double())
+            Return c
+        End Function
+    End Structure
+
+    <Serializable()> Structure MLCountType
+        Dim Total As Integer
+    End Structure
+
+    <Serializable()> Structure MLDFType : Implements ICloneable
+        Dim Active As Integer
+        Dim df() As Double
+        Dim Label As String
+        Dim LSMean() As LinTestType
+        Dim Lvl() As Integer
+        Dim NameLevels() As String
+        Dim NameVars() As String
+        Dim NumVars As Integer
+        Dim Term As Integer
+        Dim [Type] As Integer
+        Dim VarId() As Integer
+
+        Friend Function Clone() As Object Implements System.ICloneable.Clone
+            Dim c As MLDFType = Me
+            If df IsNot Nothing Then c.df = CType(df.Clone, Double())
+            If LSMean IsNot Nothing Then
+                c.LSMean = CType(LSMean.Clone, LinTestType())
+                For i As Integer = 0 To LSMean.Length - 1
+                    c.LSMean(i) = CType(LSMean(i).Clone, LinTestType)
+                Next
+            End If
+            If Lvl IsNot Nothing Then c.Lvl = CType(Lvl.Clone, Integer())
+            If NameLevels IsNot Nothing Then c.NameLevels = CType(NameLevels.Clone, String())
+            If NameVars IsNot Nothing Then c.NameVars = CType(NameVars.Clone, String())
+            If VarId IsNot Nothing Then c.VarId = CType(VarId.Clone, Integer())
+            Return c
+        End Function
+    End Structure
+
+    <Serializable()> Structure MLTermType : Implements ICloneable
+        Dim Active As Integer
+        Dim df() As Integer
+        Dim LogLike As Double
+        Dim Name As String
+        Dim NameCase As String
+        Dim NumDF As Double
+        Dim NumSubTerms As Integer
+        Dim NumVars As Integer
+        Dim Order As Integer
+        Dim SubTerms() As Integer
+        Dim Terms() As Double
+        Dim TestInfo As TermTestInfoType
+        Dim [Type] As Integer
+        Dim VarId() As Integer
+
+        Friend Function Clone() As Object Implements System.ICloneable.Clone
+            Dim c As MLTermType = Me
+            If df IsNot Nothing Then c.df = CType(df.Clone, Integer())
+            If SubTerms IsNot Nothing Then c.SubTerms = CType(SubTerms.Clone, Integer())
+            If Terms IsNot Nothing Then c.Terms = CType(Terms.Clone, Double())
+            c.TestInfo = CType(TestInfo.Clone, TermTestInfoType)
+            If VarId IsNot Nothing Then c.VarId = CType(VarId.Clone, Integer())
+            Return c
+        End Function
+    End Structure
+
+    <Serializable()> Structure MRSubMDLType
+        Dim Mdl As MdlModelType
+        Dim NumActiveXs As Double
+    End Structure
+
+    <Serializable()> Structure MultXType
+        Dim MultN As Double
+        Dim Rows() As ComparisonRowType
+        Dim Title As String
+    End Structure
+
+    <Serializable()> Structure PointerItemType
+        Dim Entry As LsLabelType
+    End Structure
+
+    <Serializable()> Structure PointerType
+        Dim Items() As PointerItemType
+        Dim Macro As Double
+    End Structure
+
+    <Serializable()> Structure ProportionStatsType
+        Dim DiffStatistic1 As Double
+        Dim DiffStatistic2 As Double
+        Dim DiffStatistic3 As Double
+        Dim OddsLimit1 As Double
+        Dim OddsLimit2 As Double
+        Dim OddsLimit3 As Double
+        Dim OddsLimit4 As Double
+        Dim OddsRatio As Double
+        Dim OddsRatioLimit As Double
+        Dim OddsRatioLower As Double
+        Dim OddsRatioUpper As Double
+        Dim Proportion1 As Integer
+        Dim Proportion2 As Integer
+        Dim RatioLower As Double
+        Dim RatioUpper As Double
+        Dim RatioValue As Double
+        Dim ZeroCellFlag As Integer
+    End Structure
+
+    <Serializable()> Structure RatioEstimatesType
+        Dim EQIIatXVal As Double
+        Dim EQIIIatXVal As Double
+        Dim GeoMeanRatio As Double
+        Dim GeoMeanRatioLower As Double
+        Dim GeoMeanRatioUpper As Double
+        Dim meanXVal As Double
+        Dim meanYVal As Double
+        Dim SlopeRatio As Double
+        Dim SlopeRatioLower As Double
+        Dim SlopeRatioUpper As Double
+        Dim varianceX As Double
+        Dim varianceY As Double
+    End Structure
+
+    <Serializable()> Structure RatioPairType
+        Dim ROR As Double
+        Dim RRR As Double
+    End Structure
+
+    <Serializable()> Structure ReportOptions
+        Dim a1_1s As Integer
+        Dim a1_1t As Integer
+        Dim a1_2s As Integer
+        Dim a1_2t As Integer
+        Dim a1_cs As Integer
+        Dim a1_rs As Integer
+        Dim a1_rt As Integer
+        Dim a2_1s As Integer
+        Dim a2_1t As Integer
+        Dim a2_2s As Integer
+        Dim a2_2t As Integer
+        Dim AccrossClrs As Double
+        Dim Adj As Double
+        Dim aij As Double
+        Dim AliasDefn As Integer
+        Dim Alpha As String
+        Dim AlphaLabel As String
+        Dim AlphaText As String
+        Dim AlphaWarning As Integer
+        Dim AvsBGraphClrs As Double
+        Dim BaseValue1 As Integer
+        Dim BaseValue10 As Integer
+        Dim BaseValue11 As Integer
+        Dim BaseValue12 As Integer
+        Dim BaseValue13 As Integer
+        Dim BaseValue14 As Integer
+        Dim BaseValue15 As Integer
+        Dim BaseValue16 As Integer
+        Dim BaseValue2 As Integer
+        Dim BaseValue3 As Integer
+        Dim BaseValue4 As Integer
+        Dim BaseValue5 As Integer
+        Dim BaseValue6 As Integer
+        Dim BaseValue7 As Integer
+        Dim BaseValue8 As Integer
+        Dim BaseValue9 As Integer
+        Dim bij As Double
+        Dim bndns As Double
+        Dim BoxGraphClrs As Double
+        Dim BvsAGraphClrs As Double
+        Dim c0006bcc391eef26445ef58c235fbf2e0 As Integer
+        Dim c05782cb07ef4d8e6be644b36f6a87402 As Integer
+        Dim c060f26569ec977afd6a0c20c325a43a6 As Double
+        Dim c2364d1f0d2cf8f9a87ae2f4f1b5d1028 As Double
+        Dim c23782498bba95cec0c8d5e38b5318831 As Integer
+        Dim c2cc7103d59b7f98b50c889bb99eb3998 As Integer
+        Dim c324b5a93a2823916d1fb6ead8e773191 As Integer
+        Dim c3f6f3f3a06c141041dcca45a14c35ada() As Integer
+        Dim c40264372bdfef5e36352a1746a609764 As Integer
+        Dim c40ad80a7ba67d7e4a881062ac5852001 As Integer
+        Dim c4769fc3994d145c5477fba2c19b6af88 As Integer
+        Dim c5a568cbe159aafb46b1913baf0574b44 As Double
+        Dim c61e6b93fd1192f21ae3f039a08c1e3c7 As Integer
+        Dim c631f1f7157f2a9a80228cceff4d69fdb As Double
+        Dim c6d0904ec9e67cbc4d86e4546c4a588bf As Integer
+        Dim c6f7086f250b6875b06ed751866e5284c As Integer
+        Dim c707e1e12ab556973b91cae842d2b6573 As Integer
+        Dim c7fbdf1b7e9bd0647b667f6b663266b2a As Integer
+        Dim c80d8d5c09217a0777a2aea8333b31000 As Integer
+        Dim c83adc4c738f4f1ced24ff5c6ea7b25a1 As Integer
+        Dim c8d03711ec30f119568d8d308ba71abf7 As Integer
+        Dim c8db94bc641ff7676491e3d8d3f4be319 As Integer
+        Dim c983c09b2583b5230b9ec292650216dab As Integer
+        Dim c988721a433dd1cc3b31e9b1db7d2c80d As Double
+        Dim c9d5242e1692986981eb826091e722908 As Double
+        Dim ca012227bf09ff04f1fe323a28e304ac8 As Integer
+        Dim cab7f978d03458bc2d5bd8810980214b6 As Integer
+        Dim CaClrs As Double
+        Dim cb18cf0e64792c575ee9df6295df581d7 As Double
+        Dim cb1f5e7a4dc2bf75420f31e894d269207 As Double
+        Dim cb27bfec6da973f30f30bca27bb2fed34 As Integer
+        Dim cb45e009f80ad20b69efeea19d645a487 As Integer
+        Dim cb780158390911074cf1528a5e7bddc12 As Integer
+        Dim cb996eaed411814c3c4b05cfdbb5d1a14 As Integer
+        Dim cbecb62b07884bee5271475adb21e7cc7 As Double
+        Dim cc5ced84d05c4ed8b41e766cf05e09755 As Double
+        Dim cd01a0d4f5b52e7f0460837ada5b1b83b As Integer
+        Dim cd5120978d5ec5bee295d5ef430e84515 As Double
+        Dim cd7608fc329de7adad6f4571a82cd7bcc As Double
+        Dim cd934bff63f9d80635c586303f029540c As Integer
+        Dim cd988937fe40b2de69cf2b7ca13afb3d3 As Integer
+        Dim cdae12603e7efb07cb582d545c5a4551e As Integer
+        Dim cdc4b1b2accee68db23845acf9988a6be As Integer
+        Dim cde0cea0086047c5f7563ccb263948db1 As Double
+        Dim cdefd5d64f0fb4482c0bfc0f41283fdf1 As Integer
+        Dim ce00ee8455c140746115b80825a0023ac As Double
+        Dim ce2301b5be575944915bca95b9e27d0fe As HypothesisRowType
+        Dim ce95b6ead8e05cfe06f1e5eda9a5ab6c9 As Double
+        Dim ced2d0391d8d26a3094fccf5f3f2e600e As Integer
+        Dim CellA As Double
+        Dim CellB As Double
+        Dim CellC As Double
+        Dim CellD As Double
+        Dim cf3d9a3f7b58891876597ebc9b482335f As Integer
+        Dim Ch2Lev As Double
+        Dim CIDiffObandTwoClrs As Double
+        Dim cij As Double
+        Dim cmax As Double
+        Dim Col As Double
+        Dim Col1 As Double
+        Dim Col2 As Double
+        Dim ColLabel1 As String
+        Dim ColLabel2 As String
+        Dim Color1 As Double
+        Dim Color2 As Double
+        Dim Color3 As Double
+        Dim Color4 As Double
+        Dim Color5 As Double
+        Dim Color6 As Double
+        Dim ColTotal1 As Double
+        Dim ColTotal2 As Double
+        Dim ColumnCount As Integer
+        Dim ColumnHeading1 As String
+        Dim ColumnHeading2 As String
+        Dim ColumnHeadingText As String
+        Dim ColumnLabel1 As String
+        Dim ColumnLabel2 As String
+        Dim ColumnLabelCount As Double
+        Dim ColumnNamesOne As Double
+        Dim ColumnNamesTwo As Double
+        Dim ColumnTitle As String
+        Dim ColumnTotal1 As Integer
+        Dim ColumnTotal2 As Integer
+        Dim ColVar2 As Integer
+        Dim ColVarString2 As String
+        Dim ComparisonValue As Double
+        Dim ConfidenceLabel As String
+        Dim ConfidenceText As String
+        Dim CornerText As String
+        Dim CornerTitle As String
+        Dim Correction As Double
+        Dim CorrectionValue As String
+        Dim Count As Double
+        Dim Count001 As Double
+        Dim Count002 As Double
+        Dim Count003 As Integer
+        Dim Count004 As Double
+        Dim Count005 As Double
+        Dim Count006 As Double
+        Dim Count007 As Double
+        Dim Count008 As Integer
+        Dim Count009 As Double
+        Dim Count010 As Double
+        Dim Count011 As Integer
+        Dim Count012 As Integer
+        Dim Count013 As Integer
+        Dim Count014 As Integer
+        Dim Count015 As Integer
+        Dim Count016 As Integer
+        Dim Count017 As Integer
+        Dim Count018 As Integer
+        Dim Count019 As Integer
+        Dim Count020 As Integer
+        Dim Count021 As Integer
+        Dim Count022 As Integer
+        Dim Count023 As Integer
+        Dim Count024 As Integer
+        Dim Count025 As Integer
+        Dim Count026 As Integer
+        Dim Count027 As Integer
+        Dim Count028 As Integer
+        Dim Count029 As Integer
+        Dim Count030 As Double
+        Dim Count031 As Double
+        Dim Count032 As Integer
+        Dim Count033 As Integer
+        Dim Count034 As Integer
+        Dim Count035 As Integer
+        Dim Count036 As Integer
+        Dim Count037 As Integer
+        Dim Count038 As Integer
+        Dim Count039 As Integer
+        Dim Count040 As Integer
+        Dim Count041 As Double
+        Dim Count042 As Double
+        Dim Count043 As Double
+        Dim Count044 As Double
+        Dim Count045 As Double
+        Dim Count046 As Double
+        Dim Count047 As Double
+        Dim Count048 As Double
+        Dim Count049 As Integer
+        Dim Count050 As Integer
+        Dim Count051 As Integer
+        Dim Count052 As Integer
+        Dim Count053 As Integer
+        Dim Count054 As Integer
+        Dim Count055 As Integer
+        Dim Count056 As Integer
+        Dim Count057 As Integer
+        Dim Count058 As Integer
+        Dim Count059 As Integer
+        Dim Count060 As Integer
+        Dim Count061 As Integer
+        Dim Count062 As Integer
+        Dim Count063 As Integer
+        Dim Count064 As Integer
+        Dim Count065 As Integer
+        Dim Count066 As Integer
+        Dim Count067 As Integer
+        Dim Count068 As Integer
+        Dim Count069 As Integer
+        Dim Count070 As Integer
+        Dim Count071 As Integer
+        Dim Count072 As Integer
+        Dim Count073 As Integer
+        Dim Count074 As Integer
+        Dim Count075 As Integer
+        Dim Count076 As Integer
+        Dim Count077 As Integer
+        Dim Count078 As Integer
+        Dim Count079 As Double
+        Dim Count080 As Double
+        Dim Count081 As Double
+        Dim Count082 As Double
+        Dim Count083 As Double
+        Dim Count084 As Double
+        Dim Count085 As Double
+        Dim Count086 As Double
+        Dim Count087 As Integer
+        Dim Count088 As Integer
+        Dim Count089 As Integer
+        Dim Count090 As Integer
+        Dim Count091 As Integer
+        Dim Count092 As Integer
+        Dim Count093 As Integer
+        Dim Count094 As Integer
+        Dim Count095 As Double
+        Dim Count096 As Double
+        Dim Count097 As Integer
+        Dim Count098 As Integer
+        Dim Count099 As Integer
+        Dim Count1 As String
+        Dim Count100 As Integer
+        Dim Count101 As Integer
+        Dim Count102 As Double
+        Dim Count103 As Double
+        Dim Count104 As Integer
+        Dim Count105 As Integer
+        Dim Count106 As Double
+        Dim Count107 As Double
+        Dim Count108 As Integer
+        Dim Count109 As Integer
+        Dim Count11 As Integer
+        Dim Count110 As Double
+        Dim Count111 As Double
+        Dim Count112 As Integer
+        Dim Count113 As Integer
+        Dim Count114 As Integer
+        Dim Count115 As Integer
+        Dim Count116 As Integer
+        Dim Count117 As Integer
+        Dim Count118 As Double
+        Dim Count119 As Double
+        Dim Count12 As Integer
+        Dim Count120 As Integer
+        Dim Count121 As Integer
+        Dim Count122 As Integer
+        Dim Count123 As Integer
+        Dim Count124 As Integer
+        Dim Count125 As Integer
+        Dim Count126 As Integer
+        Dim Count127 As Integer
+        Dim Count128 As Integer
+        Dim Count129 As Integer
+        Dim Count130 As Integer
+        Dim Count131 As Integer
+        Dim Count132 As Integer
+        Dim Count133 As Integer
+        Dim Count134 As Integer
+        Dim Count135 As Integer
+        Dim Count136 As Integer
+        Dim Count137 As Integer
+        Dim Count138 As Integer
+        Dim Count139 As Integer
+        Dim Count140 As Integer
+        Dim Count141 As Integer
+        Dim Count142 As Integer
+        Dim Count143 As Integer
+        Dim Count144 As Integer
+        Dim Count145 As Integer
+        Dim Count146 As Integer
+        Dim Count147 As Integer
+        Dim Count148 As Integer
+        Dim Count149 As Integer
+        Dim Count150 As Integer
+        Dim Count151 As Integer
+        Dim Count152 As Integer
+        Dim Count153 As Integer
+        Dim Count154 As Integer
+        Dim Count155 As Integer
+        Dim Count156 As Integer
+        Dim Count157 As Integer
+        Dim Count158 As Integer
+        Dim Count159 As Integer
+        Dim Count160 As Integer
+        Dim Count161 As Integer
+        Dim Count162 As Integer
+        Dim Count163 As Integer
+        Dim Count164 As Integer
+        Dim Count165 As Integer
+        Dim Count166 As Integer
+        Dim Count2 As String
+        Dim Count21 As Integer
+        Dim Count22 As Integer
+        Dim Count3 As String
+        Dim Count4 As String
+        Dim CountDecimals As Integer
+        Dim Counter1 As Integer
+        Dim Counter2 As Integer
+        Dim CountFmt As String
+        Dim CountFormat As String
+        Dim CountLabel As String
+        Dim Counts As CountPairType
+        Dim CovariatesName As String
+        Dim CriticalValue As Double
+        Dim CumulativeLines As Integer
+        Dim Denominator1 As Integer
+        Dim Denominator2 As Integer
+        Dim Design As DesignInputType
+        Dim df As Double
+        Dim DifferenceInterval As Double
+        Dim DiffFormat As String
+        Dim DiffLimit1 As Double
+        Dim DiffLimit2 As Double
+        Dim DiffLimit3 As Double
+        Dim DiffLimit4 As Double
+        Dim DiffLimit5 As Double
+        Dim DiffLimit6 As Double
+        Dim DiffLimit7 As Double
+        Dim DiffLowerBound As Double
+        Dim DiffMargin As Double
+        Dim DiffPrimary As IntervalOptionType
+        Dim DiffSecondary As IntervalOptionType
+        Dim DiffTest1 As Double
+        Dim DiffTest2 As Double
+        Dim DiffTest3 As Double
+        Dim DiffUpperBound As Double
+        Dim DiffValue1 As Double
+        Dim DiffValue2 As Double
+        Dim DiffValue3 As Double
+        Dim dij As Double
+        Dim DoMCSims As Double
+        Dim DoSeparateVarB As Integer
+        Dim DoSeparateVarHighDiffCI As Integer
+        Dim DoTwoByTwoColTable1 As Integer
+        Dim DoTwoByTwoColTable1b As Integer
+        Dim DoTwoByTwoRowTable1 As Integer
+        Dim DoTwoByTwoRowTable1b As Integer
+        Dim DR As Double
+        Dim EffectiveAlpha As Double
+        Dim EqualClrs As Double
+        Dim equalv As Integer
+        Dim Estimate As ConfidenceLimits.ConLimType
+        Dim EstimateFmt As String
+        Dim ExactTest As ExactTestResultType
+        Dim F1N111 As Double
+        Dim F1NN11 As Double
+        Dim FactorLabel As String
+        Dim FirstDecimals As Integer
+        Dim FirstHeaderPrinted As Integer
+        Dim FirstHigh As String
+        Dim FirstLow As String
+        Dim FirstStat As Double
+        Dim FirstVarName As String
+        Dim Flag01 As Integer
+        Dim Flag02 As Integer
+        Dim Flag03 As Integer
+        Dim Flag04 As Integer
+        Dim Flag05 As Integer
+        Dim Flag06 As Integer
+        Dim Flag07 As Integer
+        Dim Flag08 As Integer
+        Dim Flag09 As Integer
+        Dim Flag10 As Integer
+        Dim Flag11 As Integer
+        Dim Flag12 As Integer
+        Dim Flag13 As Integer
+        Dim Flag14 As Integer
+        Dim Flag15 As Integer
+        Dim Flag16 As Integer
+        Dim Flag17 As Integer
+        Dim Flag18 As Integer
+        Dim Flag19 As Integer
+        Dim Flag20 As Integer
+        Dim Flag21 As Integer
+        Dim Flag22 As Integer
+        Dim Flag23 As Integer
+        Dim fltInProfStudy1 As Integer
+        Dim fltInProfStudy2 As Integer
+        Dim fltInStudy1GivProf2 As Integer
+        Dim fltInStudy1Only As Integer
+        Dim fltInStudy2GivProf1 As Integer
+        Dim fltInStudy2Only As Integer
+        Dim fltNotInProfStudy1 As Integer
+        Dim fltNotInProfStudy2 As Integer
+        Dim fltTotalCases As Integer
+        Dim FooterMode As Integer
+        Dim FooterValue As String
+        Dim FreqVarLabel As String
+        Dim FromtoClrs As Double
+        Dim GrandTotal As Double
+        Dim Graph As Integer
+        Dim GraphBox As Integer
+        Dim GraphIMR As Integer
+        Dim GraphMeans As Integer
+        Dim GraphNP As Integer
+        Dim Group1Estimate As Double
+        Dim Group1Failures As Double
+        Dim Group1Label As String
+        Dim Group1Name As String
+        Dim Group1Successes As Integer
+        Dim Group1Total As Double
+        Dim Group1Value1 As Double
+        Dim Group1Value2 As Double
+        Dim Group1Value3 As Double
+        Dim Group2Estimate As Double
+        Dim Group2Failures As Double
+        Dim Group2Label As String
+        Dim Group2Name As String
+        Dim Group2Successes As Integer
+        Dim Group2Total As Double
+        Dim Group2Value1 As Double
+        Dim Group2Value2 As Double
+        Dim Group2Value3 As Double
+        Dim GroupLabel As String
+        Dim GroupName1 As String
+        Dim GroupName2 As String
+        Dim GroupPointer As Integer
+        Dim GroupVar1 As Double
+        Dim GroupVar1Unquoted As Double
+        Dim GroupVar2 As Double
+        Dim GroupVar2Unquoted As Double
+        Dim GroupVarName As String
+        Dim GVR As Double
+        Dim H22NN11 As TailProbabilityType
+        Dim H2NN11 As TailProbabilityType
+        Dim HasFreqVar As Integer
+        Dim HasTitles As Integer
+        Dim HighDiffCIClrs As Double
+        Dim Hypotheses() As Double
+        Dim HypothesisLabel As String
+        Dim IAdj As Integer
+        Dim InputDelta As Integer
+        Dim InputRecord As InputRecordType
+        Dim IntRateDiff As IntervalOptionType
+        Dim Iterations As Integer
+        Dim Kappa As Double
+        Dim Label1 As String
+        Dim Label2 As String
+        Dim Label3 As String
+        Dim Label4 As String
+        Dim Label5 As String
+        Dim Label6 As String
+        Dim LCMH As Double
+        Dim LCMH1 As Double
+        Dim LCMHW1 As Double
+        Dim LevelLabel As String
+        Dim LevelText As String
+        Dim LineCount As Integer
+        Dim LocationDiffCI As Double
+        Dim MaxHypotheses As Integer
+        Dim MaxSum As String
+        Dim MD As Double
+        Dim Mean1 As Double
+        Dim Mean2 As Double
+        Dim MeanDiffAltCIClrs As Double
+        Dim MeanDiffCIClrs As Double
+        Dim MeanFlag As Integer
+        Dim MeanLimit As SampleLimitType
+        Dim meanRank1 As IntervalOptionType
+        Dim MeanSD1 As Integer
+        Dim MeanSD2 As Integer
+        Dim MeasurementName As String
+        Dim med1 As Double
+        Dim med2 As Double
+        Dim MedDiff As Double
+        Dim MedSRankedDiff As Double
+        Dim mi As Double
+        Dim Mode0Setting167 As Integer
+        Dim Mode0Setting168 As Integer
+        Dim Mode0Setting169 As Integer
+        Dim Mode0Setting170 As Integer
+        Dim Mode0Setting171 As Integer
+        Dim Mode0Setting172 As Integer
+        Dim Mode0Setting174 As Integer
+        Dim Mode0Setting175 As Integer
+        Dim Mode0Setting176 As Integer
+        Dim Mode0Setting177 As Integer
+        Dim Mode0Setting178 As Integer
+        Dim Mode1Setting167 As Integer
+        Dim Mode1Setting168 As Integer
+        Dim Mode1Setting171 As Integer
+        Dim Mode1Setting174 As Integer
+        Dim Mode1Setting178 As Integer
+        Dim Mode1Setting184 As Integer
+        Dim Mode2Setting167 As Integer
+        Dim Mode2Setting168 As Integer
+        Dim Mode2Setting171 As Integer
+        Dim Mode2Setting174 As Integer
+        Dim Mode2Setting178 As Integer
+        Dim Mode2Setting184 As Integer
+        Dim n1_1s As Integer
+        Dim n1_1t As Integer
+        Dim n1_2s As Integer
+        Dim n1_2t As Integer
+        Dim njub As Double
+        Dim njubtext As String
+        Dim njump As Integer
+        Dim NonParGeoMeanRatio As GeoMeanRatioLimitsType
+        Dim NoteText As String
+        Dim NumberFormat As String
+        Dim NumDiff As Integer
+        Dim Numerator1 As Double
+        Dim Numerator2 As Double
+        Dim OddsLimitA As Double
+        Dim OddsLimitB As Double
+        Dim OddsMargin As Double
+        Dim OddsRatio As Double
+        Dim OddsTest1 As Double
+        Dim OddsTest2 As Double
+        Dim OnetoTwoClrs As Double
+        Dim Options As DecimalOptionsType
+        Dim OtherDecimals As Integer
+        Dim OutcomeLabel As String
+        Dim OutputWidth As Double
+        Dim P1 As Double
+        Dim p11 As Double
+        Dim p1hatcc As Double
+        Dim p1hatex As Double
+        Dim p1hatnc As Double
+        Dim p1hatno As Double
+        Dim P2 As Double
+        Dim p21 As Double
+        Dim P2Mess As String
+        Dim P2MessFoot As Double
+        Dim p2mi As Double
+        Dim P2T As RatioEstimatesType
+        Dim PageLimit As Integer
+        Dim PairFlag As Integer
+        Dim PairLimit As SampleLimitType
+        Dim PercentDecimals As Integer
+        Dim pij As Double
+        Dim pk As Double
+        Dim PooledProportion As Double
+        Dim PopulationVarName As String
+        Dim PowerLabel As String
+        Dim PrimaryEnabled As Integer
+        Dim PrimaryFirstAlternate1 As Integer
+        Dim PrimaryFirstAlternate2 As Integer
+        Dim PrimaryFirstAlternate3 As Integer
+        Dim PrimaryFirstAlternate4 As Integer
+        Dim PrimaryFirstAlternate5 As Integer
+        Dim PrimaryFirstAlternate6 As Integer
+        Dim PrimaryFirstDefault1 As Integer
+        Dim PrimaryFirstDefault2 As Integer
+        Dim PrimaryFirstDefault3 As Integer
+        Dim PrimaryFirstDefault4 As Integer
+        Dim PrimaryFirstDefault5 As Integer
+        Dim PrimaryFirstDefault6 As Integer
+        Dim PrimaryOption1 As Integer
+        Dim PrimaryOption2 As Integer
+        Dim PrimaryOption3 As Integer
+        Dim PrimaryOption4 As Integer
+        Dim PrimarySecondAlternate1 As Integer
+        Dim PrimarySecondAlternate2 As Integer
+        Dim PrimarySecondAlternate3 As Integer
+        Dim PrimarySecondAlternate4 As Integer
+        Dim PrimarySecondAlternate5 As Integer
+        Dim PrimarySecondAlternate6 As Integer
+        Dim PrimarySecondDefault1 As Integer
+        Dim PrimarySecondDefault2 As Integer
+        Dim PrimarySecondDefault3 As Integer
+        Dim PrimarySecondDefault4 As Integer
+        Dim PrimarySecondDefault5 As Integer
+        Dim PrimarySecondDefault6 As Integer
+        Dim PrimaryStage As SectionVariable.P2ScoreType
+        Dim PrimaryThirdAlternate1 As Integer
+        Dim PrimaryThirdAlternate2 As Integer
+        Dim PrimaryThirdAlternate3 As Integer
+        Dim PrimaryThirdAlternate4 As Integer
+        Dim PrimaryThirdDefault1 As Integer
+        Dim PrimaryThirdDefault2 As Integer
+        Dim PrimaryThirdDefault3 As Integer
+        Dim PrimaryThirdDefault4 As Integer
+        Dim ProbFormat As String
+        Dim Prop2CriticalValue As Double
+        Dim PropCriticalValue As Double
+        Dim Proportion1 As Double
+        Dim Proportion2 As Double
+        Dim ProportionCount As Double
+        Dim ProportionCount1 As Double
+        Dim ProportionCount2 As Double
+        Dim ProportionFormat As String
+        Dim Psi As Integer
+        Dim Q As Double
+        Dim QuaternaryStage As SectionVariable.P2ScoreType
+        Dim RankDiff As IntervalOptionType
+        Dim Rate1 As Double
+        Dim Rate2 As Double
+        Dim RatioFormat As String
+        Dim RatioLimit1 As Double
+        Dim RatioLimit2 As Double
+        Dim RatioLimit3 As Double
+        Dim RatioLimit4 As Double
+        Dim RatioLimit5 As Double
+        Dim RatioLowerBound As Double
+        Dim RatioMargin As Double
+        Dim RatioPrimary As IntervalOptionType
+        Dim Ratios As RatioPairType
+        Dim RatioSecondary As IntervalOptionType
+        Dim RatioTest1 As Double
+        Dim RatioTest2 As Double
+        Dim RatioTest3 As Double
+        Dim RatioUpperBound As Double
+        Dim reperr As Integer
+        Dim Report1 As Double
+        Dim Report10 As Double
+        Dim Report100 As Integer
+        Dim Report101 As Integer
+        Dim Report102 As Double
+        Dim Report103 As Integer
+        Dim Report104 As Integer
+        Dim Report105 As Integer
+        Dim Report106 As Integer
+        Dim Report107 As Integer
+        Dim Report108 As Integer
+        Dim Report109 As Integer
+        Dim Report11 As Integer
+        Dim Report110 As Integer
+        Dim Report111 As Integer
+        Dim Report112 As Integer
+        Dim Report113 As Integer
+        Dim Report114 As Integer
+        Dim Report115 As Integer
+        Dim Report116 As Integer
+        Dim Report117 As Integer
+        Dim Report118 As Double
+        Dim Report119 As Double
+        Dim Report12 As Integer
+        Dim Report120 As Integer
+        Dim Report121 As Integer
+        Dim Report122 As Integer
+        Dim Report123 As Integer
+        Dim Report124 As Integer
+        Dim Report125 As Integer
+        Dim Report126 As Integer
+        Dim Report127 As Integer
+        Dim Report128 As Integer
+        Dim Report129 As Integer
+        Dim Report13 As Integer
+        Dim Report130 As Integer
+        Dim Report131 As Integer
+        Dim Report132 As Integer
+        Dim Report133 As Integer
+        Dim Report134 As Integer
+        Dim Report135 As Integer
+        Dim Report136 As Integer
+        Dim Report137 As Integer
+        Dim Report138 As Integer
+        Dim Report139 As Integer
+        Dim Report14 As Integer
+        Dim Report140 As Integer
+        Dim Report141 As Integer
+        Dim Report142 As Integer
+        Dim Report143 As Integer
+        Dim Report144 As Integer
+        Dim Report145 As Integer
+        Dim Report146 As Integer
+        Dim Report147 As Integer
+        Dim Report148 As Integer
+        Dim Report149 As Integer
+        Dim Report15 As Integer
+        Dim Report150 As Integer
+        Dim Report151 As Integer
+        Dim Report152 As Integer
+        Dim Report153 As Integer
+        Dim Report154 As Integer
+        Dim Report155 As Integer
+        Dim Report156 As Integer
+        Dim Report157 As Integer
+        Dim Report158 As Integer
+        Dim Report159 As Integer
+        Dim Report16 As Integer
+        Dim Report160 As Integer
+        Dim Report161 As Integer
+        Dim Report162 As Integer
+        Dim Report163 As Integer
+        Dim Report164 As Integer
+        Dim Report165 As Integer
+        Dim Report166 As Integer
+        Dim Report169 As Integer
+        Dim Report17 As Integer
+        Dim Report170 As Integer
+        Dim Report171 As Integer
+        Dim Report172 As Integer
+        Dim Report173 As Integer
+        Dim Report174 As Integer
+        Dim Report18 As Integer
+        Dim Report19 As Integer
+        Dim Report2 As Double
+        Dim Report20 As Integer
+        Dim Report21 As Integer
+        Dim Report22 As Integer
+        Dim Report23 As Integer
+        Dim Report24 As Integer
+        Dim Report25 As Integer
+        Dim Report26 As Integer
+        Dim Report27 As Integer
+        Dim Report28 As Integer
+        Dim Report29 As Integer
+        Dim Report3 As Integer
+        Dim Report30 As Double
+        Dim Report31 As Integer
+        Dim Report32 As Integer
+        Dim Report33 As Integer
+        Dim Report34 As Integer
+        Dim Report35 As Integer
+        Dim Report36 As Integer
+        Dim Report37 As Integer
+        Dim Report38 As Integer
+        Dim Report39 As Integer
+        Dim Report4 As Double
+        Dim Report40 As Integer
+        Dim Report41 As Double
+        Dim Report42 As Integer
+        Dim Report43 As Integer
+        Dim Report44 As Double
+        Dim Report45 As Double
+        Dim Report46 As Double
+        Dim Report47 As Integer
+        Dim Report48 As Integer
+        Dim Report49 As Integer
+        Dim Report5 As Double
+        Dim Report50 As Integer
+        Dim Report51 As Integer
+        Dim Report52 As Integer
+        Dim Report53 As Integer
+        Dim Report54 As Integer
+        Dim Report55 As Integer
+        Dim Report56 As Integer
+        Dim Report57 As Integer
+        Dim Report58 As Integer
+        Dim Report59 As Integer
+        Dim Report6 As Double
+        Dim Report60 As Integer
+        Dim Report61 As Integer
+        Dim Report62 As Integer
+        Dim Report63 As Integer
+        Dim Report64 As Integer
+        Dim Report65 As Integer
+        Dim Report66 As Integer
+        Dim Report67 As Integer
+        Dim Report68 As Integer
+        Dim Report69 As Integer
+        Dim Report7 As Double
+        Dim Report70 As Integer
+        Dim Report71 As Integer
+        Dim Report72 As Integer
+        Dim Report73 As Integer
+        Dim Report74 As Integer
+        Dim Report75 As Integer
+        Dim Report76 As Integer
+        Dim Report77 As Integer
+        Dim Report78 As Integer
+        Dim Report79 As Double
+        Dim Report8 As Integer
+        Dim Report80 As Integer
+        Dim Report81 As Integer
+        Dim Report82 As Double
+        Dim Report83 As Double
+        Dim Report84 As Double
+        Dim Report85 As Integer
+        Dim Report86 As Integer
+        Dim Report87 As Integer
+        Dim Report88 As Integer
+        Dim Report89 As Integer
+        Dim Report9 As Double
+        Dim Report90 As Integer
+        Dim Report91 As Integer
+        Dim Report92 As Integer
+        Dim Report93 As Integer
+        Dim Report94 As Integer
+        Dim Report95 As Integer
+        Dim Report96 As Integer
+        Dim Report97 As Integer
+        Dim Report98 As Integer
+        Dim Report99 As Integer
+        Dim ReportEnabled As Integer
+        Dim ResetFlag As Integer
+        Dim ResponseLabel1 As String
+        Dim ResponseLabel2 As String
+        Dim ResponseName As String
+        Dim ResponseName1 As String
+        Dim ResponseName2 As String
+        Dim ResponseVarName As String
+        Dim Row As Double
+        Dim Row1 As Double
+        Dim Row2 As Double
+        Dim RowHeading1 As String
+        Dim RowHeading2 As String
+        Dim RowLabel1 As String
+        Dim RowLabel2 As String
+        Dim RowLabelCount As Double
+        Dim RowNamesOne As Double
+        Dim RowNamesTwo As Double
+        Dim RowTitle As String
+        Dim RowTotal1 As Double
+        Dim RowTotal2 As Double
+        Dim RR As Double
+        Dim RRate As Double
+        Dim Ruler As Double
+        Dim S1 As Double
+        Dim S2 As Double
+        Dim SampleLabel As String
+        Dim sampleN As Double
+        Dim sampleN1 As Double
+        Dim sampleN2 As Double
+        Dim sampleNx1 As Double
+        Dim sampleNx2 As Double
+        Dim sampleP1 As Double
+        Dim sampleP2 As Double
+        Dim sampleR1 As Double
+        Dim sampleR2 As Double
+        Dim sampleSx1 As Double
+        Dim sampleSx2 As Double
+        Dim ScaleDiffCI As Double
+        Dim SecondaryFirstAlternate1 As Integer
+        Dim SecondaryFirstAlternate2 As Integer
+        Dim SecondaryFirstAlternate3 As Integer
+        Dim SecondaryFirstAlternate4 As Integer
+        Dim SecondaryFirstAlternate5 As Integer
+        Dim SecondaryFirstAlternate6 As Integer
+        Dim SecondaryFirstDefault1 As Integer
+        Dim SecondaryFirstDefault2 As Integer
+        Dim SecondaryFirstDefault3 As Integer
+        Dim SecondaryFirstDefault4 As Integer
+        Dim SecondaryFirstDefault5 As Integer
+        Dim SecondaryFirstDefault6 As Integer
+        Dim SecondaryOption1 As Integer
+        Dim SecondaryOption2 As Integer
+        Dim SecondaryOption3 As Integer
+        Dim SecondaryOption4 As Integer
+        Dim SecondarySecondAlternate1 As Integer
+        Dim SecondarySecondAlternate2 As Integer
+        Dim SecondarySecondAlternate3 As Integer
+        Dim SecondarySecondAlternate4 As Integer
+        Dim SecondarySecondAlternate5 As Integer
+        Dim SecondarySecondAlternate6 As Integer
+        Dim SecondarySecondDefault1 As Integer
+        Dim SecondarySecondDefault2 As Integer
+        Dim SecondarySecondDefault3 As Integer
+        Dim SecondarySecondDefault4 As Integer
+        Dim SecondarySecondDefault5 As Integer
+        Dim SecondarySecondDefault6 As Integer
+        Dim SecondaryStage As SectionVariable.P2ScoreType
+        Dim SecondaryThirdAlternate1 As Integer
+        Dim SecondaryThirdAlternate2 As Integer
+        Dim SecondaryThirdAlternate3 As Integer
+        Dim SecondaryThirdAlternate4 As Integer
+        Dim SecondaryThirdDefault1 As Integer
+        Dim SecondaryThirdDefault2 As Integer
+        Dim SecondaryThirdDefault3 As Integer
+        Dim SecondaryThirdDefault4 As Integer
+        Dim SecondaryTotal As Integer
+        Dim SecondHeaderPrinted As Integer
+        Dim SecondHigh As String
+        Dim SecondLow As String
+        Dim SecondMode0Setting256 As Integer
+        Dim SecondMode0Setting257 As Integer
+        Dim SecondMode1Setting256 As Integer
+        Dim SecondMode1Setting257 As Integer
+        Dim SecondMode2Setting256 As Integer
+        Dim SecondMode2Setting257 As Integer
+        Dim SecondStat As Double
+        Dim Section1 As Integer
+        Dim Section10 As Integer
+        Dim Section101 As Integer
+        Dim Section102 As Integer
+        Dim Section103 As Integer
+        Dim Section104 As Integer
+        Dim Section11 As Integer
+        Dim Section111 As Integer
+        Dim Section112 As Integer
+        Dim Section113 As Integer
+        Dim Section114 As Integer
+        Dim Section12 As Integer
+        Dim Section127 As Integer
+        Dim Section128 As Integer
+        Dim Section129 As Integer
+        Dim Section13 As Integer
+        Dim Section130 As Integer
+        Dim Section14 As Integer
+        Dim Section143 As Integer
+        Dim Section144 As Integer
+        Dim Section145 As Integer
+        Dim Section146 As Integer
+        Dim Section15 As Integer
+        Dim Section159 As Integer
+        Dim Section16 As Integer
+        Dim Section160 As Integer
+        Dim Section161 As Integer
+        Dim Section162 As Integer
+        Dim Section17 As Integer
+        Dim Section175 As Integer
+        Dim Section176 As Integer
+        Dim Section177 As Integer
+        Dim Section178 As Integer
+        Dim Section18 As Integer
+        Dim Section19 As Integer
+        Dim Section1Printed As Integer
+        Dim Section2 As Integer
+        Dim Section20 As Integer
+        Dim Section21 As Integer
+        Dim Section22 As Integer
+        Dim Section23 As Integer
+        Dim Section2Printed As Integer
+        Dim Section3 As Integer
+        Dim Section3Printed As Integer
+        Dim Section4 As Integer
+        Dim Section5 As Integer
+        Dim Section6 As Integer
+        Dim Section7 As Integer
+        Dim Section70 As Integer
+        Dim Section71 As Integer
+        Dim Section72 As Integer
+        Dim Section73 As Integer
+        Dim Section74 As Integer
+        Dim Section75 As Integer
+        Dim Section76 As Integer
+        Dim Section77 As Integer
+        Dim Section78 As Integer
+        Dim Section79 As Integer
+        Dim Section8 As Integer
+        Dim Section82 As Integer
+        Dim Section83 As Integer
+        Dim Section84 As Integer
+        Dim Section87 As Integer
+        Dim Section88 As Integer
+        Dim Section89 As Integer
+        Dim Section9 As Integer
+        Dim Section92 As Integer
+        Dim Section93 As Integer
+        Dim Section94 As Integer
+        Dim SectionFlag As Integer
+        Dim Setting153 As Integer
+        Dim Setting154 As Integer
+        Dim Setting155 As Integer
+        Dim Setting156 As Integer
+        Dim Setting157 As Integer
+        Dim Setting158 As Integer
+        Dim Setting159 As Integer
+        Dim Setting160 As Integer
+        Dim Setting21 As Integer
+        Dim Setting22 As Integer
+        Dim Setting230 As Integer
+        Dim Setting231 As Integer
+        Dim Setting232 As Integer
+        Dim Setting233 As Integer
+        Dim Setting234 As Integer
+        Dim Setting235 As Integer
+        Dim Setting236 As Integer
+        Dim Setting237 As Integer
+        Dim Setting238 As Integer
+        Dim Setting243 As Integer
+        Dim Setting244 As Integer
+        Dim Setting245 As Integer
+        Dim Setting246 As Integer
+        Dim Setting247 As Integer
+        Dim Setting248 As Integer
+        Dim Setting249 As Integer
+        Dim Setting250 As Integer
+        Dim Setting251 As Integer
+        Dim Setting420 As Integer
+        Dim Settings As ConfidenceSettingsType
+        Dim ShowAdjusted As Integer
+        Dim ShowApproxTests As Double
+        Dim ShowChiSquareTests As Double
+        Dim ShowCorrectedTests As Integer
+        Dim ShowCounts As Integer
+        Dim ShowCrossTab As Integer
+        Dim ShowDifferenceTests As Integer
+        Dim ShowExactTests As Double
+        Dim ShowItem1 As Integer
+        Dim ShowItem10 As Integer
+        Dim ShowItem11 As Integer
+        Dim ShowItem115 As Integer
+        Dim ShowItem116 As Integer
+        Dim ShowItem117 As Integer
+        Dim ShowItem118 As Integer
+        Dim ShowItem119 As Integer
+        Dim ShowItem12 As Integer
+        Dim ShowItem120 As Integer
+        Dim ShowItem13 As Integer
+        Dim ShowItem131 As Integer
+        Dim ShowItem132 As Integer
+        Dim ShowItem133 As Integer
+        Dim ShowItem134 As Integer
+        Dim ShowItem135 As Integer
+        Dim ShowItem136 As Integer
+        Dim ShowItem14 As Integer
+        Dim ShowItem147 As Integer
+        Dim ShowItem148 As Integer
+        Dim ShowItem149 As Integer
+        Dim ShowItem15 As Integer
+        Dim ShowItem150 As Integer
+        Dim ShowItem151 As Integer
+        Dim ShowItem152 As Integer
+        Dim ShowItem16 As Integer
+        Dim ShowItem163 As Integer
+        Dim ShowItem164 As Integer
+        Dim ShowItem165 As Integer
+        Dim ShowItem166 As Integer
+        Dim ShowItem167 As Integer
+        Dim ShowItem168 As Integer
+        Dim ShowItem17 As Integer
+        Dim ShowItem18 As Integer
+        Dim ShowItem19 As Integer
+        Dim ShowItem2 As Integer
+        Dim ShowItem20 As Integer
+        Dim ShowItem21 As Integer
+        Dim ShowItem22 As Integer
+        Dim ShowItem23 As Integer
+        Dim ShowItem24 As Integer
+        Dim ShowItem25 As Integer
+        Dim ShowItem26 As Integer
+        Dim ShowItem27 As Integer
+        Dim ShowItem28 As Integer
+        Dim ShowItem29 As Integer
+        Dim ShowItem3 As Integer
+        Dim ShowItem30 As Integer
+        Dim ShowItem31 As Integer
+        Dim ShowItem32 As Integer
+        Dim ShowItem33 As Integer
+        Dim ShowItem34 As Integer
+        Dim ShowItem35 As Integer
+        Dim ShowItem36 As Integer
+        Dim ShowItem37 As Integer
+        Dim ShowItem38 As Integer
+        Dim ShowItem39 As Integer
+        Dim ShowItem4 As Integer
+        Dim ShowItem40 As Integer
+        Dim ShowItem41 As Integer
+        Dim ShowItem42 As Integer
+        Dim ShowItem5 As Integer
+        Dim ShowItem55 As Integer
+        Dim ShowItem56 As Integer
+        Dim ShowItem57 As Integer
+        Dim ShowItem58 As Integer
+        Dim ShowItem59 As Integer
+        Dim ShowItem6 As Integer
+        Dim ShowItem60 As Integer
+        Dim ShowItem7 As Integer
+        Dim ShowItem8 As Integer
+        Dim ShowItem9 As Integer
+        Dim ShowMarginal As Integer
+        Dim ShowOddsLimits As Double
+        Dim ShowOddsRatios As Integer
+        Dim ShowOtherLimits As Double
+        Dim ShowPearson As Integer
+        Dim ShowPercent As Integer
+        Dim ShowProportions As Integer
+        Dim ShowRatioTests As Integer
+        Dim ShowRowPercents As Integer
+        Dim ShowSummary As Integer
+        Dim ShowTotalPercents As Integer
+        Dim ShowVariant0 As Integer
+        Dim ShowVariant1 As Integer
+        Dim ShowVariant2 As Integer
+        Dim ShowVariant3 As Integer
+        Dim ShowVariants As Integer
+        Dim SigDigits As Integer
+        Dim SizeLabel As String
+        Dim Slope1 As Double
+        Dim Slope2 As Double
+        Dim sm1 As Double
+        Dim SpecifiedNames As String
+        Dim ST2 As Double
+        Dim ST2C As Double
+        Dim StandardError As Double
+        Dim StatFormat As String
+        Dim Stats As ProportionStatsType
+        Dim Status As Integer
+        Dim StdError As Double
+        Dim SubtitleText As String
+        Dim sumadded As Integer
+        Dim SumFlag As Integer
+        Dim Summary As SampleSummaryType
+        Dim Summary1 As Integer
+        Dim Summary2 As Integer
+        Dim Summary3 As Integer
+        Dim Summary4 As Integer
+        Dim SummaryTotal As Integer
+        Dim sw_tab As Integer
+        Dim T1 As Double
+        Dim T2 As Double
+        Dim T2C As Double
+        Dim T2MC As Double
+        Dim TableCounts As DataRecords.ColorSetting
+        Dim TableOpen As Integer
+        Dim TableRows As Integer
+        Dim TempColVarName As String
+        Dim TempRowVarName As String
+        Dim TertiaryStage As SectionVariable.P2ScoreType
+        Dim Test As AlphaSettingType
+        Dim TestResults() As Double
+        Dim Tests() As TestStatisticType
+        Dim ThirdHeaderPrinted As Integer
+        Dim ThirdMode0Setting261 As Integer
+        Dim ThirdMode0Setting262 As Integer
+        Dim ThirdMode0Setting263 As Integer
+        Dim ThirdMode1Setting261 As Integer
+        Dim ThirdMode1Setting262 As Integer
+        Dim ThirdMode1Setting263 As Integer
+        Dim ThirdMode2Setting261 As Integer
+        Dim ThirdMode2Setting262 As Integer
+        Dim ThirdMode2Setting263 As Integer
+        Dim Title As String
+        Dim Title1 As Integer
+        Dim Title2 As Integer
+        Dim Title3 As Integer
+        Dim Title4 As Integer
+        Dim TitleText As String
+        Dim Total As Double
+        Dim txtMVar As String
+        Dim UCMH As Double
+        Dim UCMHW1 As Double
+        Dim UserSpecifiedNames As String
+        Dim Value10 As Double
+        Dim Value11 As Double
+        Dim Value12 As Double
+        Dim Value13 As Double
+        Dim Value14 As Double
+        Dim Value15 As Double
+        Dim Value16 As Double
+        Dim Value17 As Double
+        Dim Value18 As Double
+        Dim Value19First As Double
+        Dim Value19Second As Double
+        Dim Value20First As Double
+        Dim Value20Second As Double
+        Dim Value21First As Double
+        Dim Value21Second As Double
+        Dim Value4 As Double
+        Dim Value5 As Double
+        Dim Value6 As Double
+        Dim Value7 As Double
+        Dim Value8 As Double
+        Dim Value9 As Double
+        Dim ValueFormat As String
+        Dim ValueMess As String
+        Dim VarErrorsLine2 As Integer
+        Dim varh1 As Double
+        Dim Variable As VariableNameType
+        Dim VDiffCI As Double
+        Dim vSampleFreq1 As String
+        Dim vSampleFreq2 As String
+        Dim vSampleMean2 As Integer
+        Dim vSampleProp1 As String
+        Dim vSampleProp2 As String
+        Dim vSamplesize As Double
+        Dim XValStr As String
+        Dim XValue As Double
+        Dim YValBStr As String
+        Dim YValue As Double
+        Dim Z2 As Double
+        Dim Z2C As Double
+    End Structure
+
+    <Serializable()> Structure SampleCell
+        Dim Count As Double
+        Dim Mean As Double
+        Dim StdDev As Double
+    End Structure
+
+    <Serializable()> Structure SampleLimitType
+        Dim MaxN As String
+    End Structure
+
+    <Serializable()> Structure SampleSummaryType
+        Dim vSampleFreq1 As Double
+        Dim vSampleFreq2 As Double
+        Dim vSampleMean1 As Integer
+        Dim vSampleProp1 As Double
+        Dim vSampleProp2 As Double
+    End Structure
+
+    <Serializable()> Structure Section
+        Dim Adjustment As AdjustmentMethod
+        Dim AlternativeHypo As Double
+        Dim BaseX As String
+        Dim Cat() As MLCatType
+        Dim CBYValueIndicator() As Boolean
+        Dim ColIndex() As Double
+        Dim Comp() As CompType
+        Dim ControlAltHypo As FENBEFEN.Enums._AlternativeHypo
+        Dim ControlMethod As BlockKind
+        Dim DetailLevel() As DetailLevelType
+        Dim FacName As String
+        Dim FactorName As String
+        Dim FixedX As Boolean
+        Dim Frequency As Boolean
+        Dim Grp1Name As String
+        Dim HasExtraColumns As Boolean
+        Dim HOTCont As Boolean
+        Dim IsVars() As Boolean
+        Dim ItemCount As Integer
+        Dim Items() As SectionItemType
+        Dim Kind As BlockKind
+        Dim LineSerYValueIndicator() As Boolean
+        Dim MCnt As Integer
+        Dim MeanList() As ComparisonSet
+        Dim MLev() As LevelRowsType
+        Dim Mtype As BlockKind
+        Dim MultX() As MultXType
+        Dim NoIntcpt As Boolean
+        Dim NumArrayDataset As Integer
+        Dim NumBaseX As Integer
+        Dim NumC As Integer
+        Dim NumCols As Integer
+        Dim NumCX_0_MdlxUsed As Integer
+        Dim NumLevels As Integer
+        Dim NumMeans As Integer
+        Dim NumPCols As Integer
+        Dim NumStructGrp_Keys As Integer
+        Dim NumWCols As Integer
+        Dim Numx_0_MdlxUsed As Integer
+        Dim NumXCoeff As Integer
+        Dim NVars As Integer
+        Dim NXCount As Integer
+        Dim PairwiseMaxVars As Integer
+        Dim PairwiseMethod As AdjustmentMethod
+        Dim Ptr() As PointerType
+        Dim RegioMult As Integer
+        Dim SectionLabel As String
+        Dim SectionTitle As String
+        Dim SetCount As Integer
+        Dim Sets() As ComparisonSet
+        Dim ShowControl As Integer
+        Dim ShowDetail As Integer
+        Dim ShowNotes As Boolean
+        Dim ShowPairwise As Integer
+        Dim ShowReport As Integer
+        Dim ShowSummary As Integer
+        Dim TRep As Integer
+        Dim TRepFact As AdjustmentMethod
+        Dim Valid As Boolean
+        Dim ValueCount As Integer
+        Dim Vars() As Double
+        Dim VarsOD() As Double
+        Dim WCol() As WorkColumnType
+        Dim XDescr() As ComparisonSet
+        Dim XValue() As Double
+    End Structure
+
+    <Serializable()> Structure SectionItemType
+        Dim GroupCount As Integer
+        Dim Groups() As ItemGroupType
+        Dim Kind As Integer
+        Dim MedianGroupCount As Integer
+        Dim MedianGroups() As ItemGroupType
+        Dim VariableName As String
+    End Structure
+
+    <Serializable()> Structure TailProbabilityType
+        Dim Both As Double
+        Dim Lower As Double
+        Dim Upper As Double
+    End Structure
+
+    <Serializable()> Structure TermTestInfoType : Implements ICloneable
+        Dim BaseId() As Integer
+        Dim C_Type() As Integer
+        Dim NumLevels() As Double
+        Dim VarId() As Integer
+
+        Friend Function Clone() As Object Implements System.ICloneable.Clone
+            Dim c As TermTestInfoType = Me
+            If BaseId IsNot Nothing Then c.BaseId = CType(BaseId.Clone, Integer())
+            If C_Type IsNot Nothing Then c.C_Type = CType(C_Type.Clone, Integer())
+            If NumLevels IsNot Nothing Then c.NumLevels = CType(NumLevels.Clone, Double())
+            If VarId IsNot Nothing Then c.VarId = CType(VarId.Clone, Integer())
+            Return c
+        End Function
+    End Structure
+
+    <Serializable()> Structure TestStatisticType
+        Dim Prob As String
+        Dim Prob1 As Integer
+        Dim Prob2 As Integer
+        Dim Ts As Double
+        Dim TS1 As Double
+        Dim TS2 As Double
+    End Structure
+
+    <Serializable()> Structure VariableNameType
+        Dim Name As String
+    End Structure
+
+    <Serializable()> Structure WorkColumnType
+        Dim ComputeVarName As String
+        Dim [CType] As CellKind
+        Dim Level() As WorkLevelType
+        Dim MaxIndex As Integer
+        Dim OldNumLevels As Integer
+    End Structure
+
+    <Serializable()> Structure WorkLevelType
+        Dim arLp() As String
+        Dim sbLvl() As Double
+        Dim Stats As LSMeanType
+    End Structure
+
+End Module
+End Namespace

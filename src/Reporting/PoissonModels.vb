@@ -1,0 +1,897 @@
+Namespace Reporting
+Partial Public NotInheritable Class PoissonModels
+
+    <Serializable()> Public Structure AnalysisData : Implements ICloneable
+        Dim Alpha As Double
+        Dim AxisScale As Integer
+        Dim Bandwidth As Double
+        Dim BandwidthInput As Double
+        Dim BandwidthType As Integer
+        Dim CalcRows As Double
+        Dim CauseCount As Integer
+        Dim CensorColumn As Integer
+        Dim CensorValues() As String
+        Dim CensorVarNo As Integer
+        Dim ConfidenceIndex As Integer
+        Dim ConfLimitType As Integer
+        Dim ConvergenceTolerance As Double
+        Dim CountVarNo As Integer
+        Dim CrossoverProbability As Double
+        Dim CrossoverRate As Double
+        Dim CurrentGroup As Integer
+        Dim DataOption As Integer
+        Dim DerivativeEpsilon As Double
+        Dim DeriveStepFactor As Double
+        Dim DigitCount As Integer
+        Dim DisplayLevel As Integer
+        Dim Dist As Integer
+        Dim Distribution As Integer
+        Dim DistributionIndex As Integer
+        Dim DistributionType As Integer
+        Dim DistType As Integer
+        Dim Epsilon As Double
+        Dim EstimationMethod As Integer
+        Dim EventNames() As String
+        Dim FailedLabel As String
+        Dim FirstData As Double
+        Dim FixedThreshold As Integer
+        Dim ForDec As Double
+        Dim FreqColumn As Integer
+        Dim Group() As WeibullGroupType
+        Dim GroupCount As Integer
+        Dim GroupFactor As Integer
+        Dim GroupIndex As Integer
+        Dim GroupLabelFormat As String
+        Dim GroupPointer As Integer
+        Dim Groups() As WeibullGroupType
+        Dim GroupVariable As Integer
+        Dim GroupVariableIndex As Integer
+        Dim GroupVarNo As Integer
+        Dim HazardLimitHigh As Double
+        Dim HazardLimitLow As Double
+        Dim HazardMax As Double
+        Dim HazardMin As Double
+        Dim HazardValueHigh As Double
+        Dim HazardValueLow As Double
+        Dim IGroup As Integer
+        Dim Initialized As Integer
+        Dim InitialShape As Double
+        Dim InitialStepSize As Double
+        Dim InputCount As Integer
+        Dim InputValues() As Double
+        Dim IntervalCensorLabel As String
+        Dim ItemCount As Integer
+        Dim KernelType As Integer
+        Dim LabelFormat As String
+        Dim LabFlag As Integer
+        Dim LeftCensorLabel As String
+        Dim LowerAxisLimit As Double
+        Dim LowerBound As Double
+        Dim MaxFailTime As Double
+        Dim MaxIterations As Integer
+        Dim MaxNewtonIterations As Integer
+        Dim MaxRestarts As Integer
+        Dim MaxRows As Integer
+        Dim MaxSearchIterations As Integer
+        Dim MaxSteps As Integer
+        Dim MaxTime As Double
+        Dim MaxVarNo As Integer
+        Dim MinTime As Double
+        Dim MixFactor As Double
+        Dim MutationFactor As Double
+        Dim Ngroups As Double
+        Dim NoteText1 As String
+        Dim NoteText2 As String
+        Dim NoteText3 As String
+        Dim NoteText4 As String
+        Dim Nrows As Integer
+        Dim NumberFormat As String
+        Dim NumCensorLevels As Integer
+        Dim NumEventNames As Integer
+        Dim NumGroups As Double
+        Dim NumObs As Integer
+        Dim NumPercentiles As Integer
+        Dim NumProbabilities As Integer
+        Dim NumReliabilityTimes As Integer
+        Dim NumRelTimes As Integer
+        Dim NumRows As Double
+        Dim NumTimes As Integer
+        Dim NumValues As Integer
+        Dim NumVariables As Integer
+        Dim NumVars As Double
+        Dim OutputTypeCount As Integer
+        Dim P1DC As Integer
+        Dim P1DG As Integer
+        Dim P1DL As Integer
+        Dim P1DP As Integer
+        Dim P1DX() As Double
+        Dim P1MaxDec As Double
+        Dim ParameterCount As Integer
+        Dim ParamLabelFlag As Integer
+        Dim PercentileCount As Integer
+        Dim PercentileProbabilities() As Double
+        Dim PercentileProbs() As Double
+        Dim Percentiles() As Double
+        Dim PercentileValues() As Integer
+        Dim PlotColumns As Integer
+        Dim PlotSymbol As Integer
+        Dim PopulationSize As Integer
+        Dim Precision As Double
+        Dim PrintAllHeaderFont As Integer
+        Dim Probabilities() As Double
+        Dim ProbabilityCount As Integer
+        Dim RangeValue As Double
+        Dim RankMethod As Double
+        Dim RankOption As Integer
+        Dim RegressionDirection As Integer
+        Dim RegressionType As Integer
+        Dim ReliabilityCount As Integer
+        Dim ReliabilityTimes() As Double
+        Dim RelTimes() As Double
+        Dim ReportRows As Integer
+        Dim Resolution As Double
+        Dim RightCensorLabel As String
+        Dim RowCount As Integer
+        Dim RowCounter As Integer
+        Dim RowLimit As Integer
+        Dim ScaleStart As Double
+        Dim ScaleType As Integer
+        Dim SearchSteps As Integer
+        Dim ShapeStart As Double
+        Dim SortOption As Integer
+        Dim Spread As Double
+        Dim StartingValue As Double
+        Dim StartSpread As Double
+        Dim StartTimeIndex As Integer
+        Dim StepReduction As Double
+        Dim StepSize As Double
+        Dim StopRows As Integer
+        Dim StrataVarNo As Integer
+        Dim SymbolIndex As Integer
+        Dim SymbolSize As Double
+        Dim ThresholdLowerLimit As Double
+        Dim ThresholdMethod As Integer
+        Dim ThresholdMode As Integer
+        Dim ThresholdStart As Integer
+        Dim ThresholdText As String
+        Dim ThresholdValue As Double
+        Dim Time0VarNo As Integer
+        Dim TimeCount As Integer
+        Dim TimeFractions() As Double
+        Dim Times() As Double
+        Dim TimeScale As Integer
+        Dim TimeUnit As Integer
+        Dim Tmax As Double
+        Dim Tolerance As Double
+        Dim TransformMode As Integer
+        Dim TransformType As Integer
+        Dim UnitIndex As Integer
+        Dim UpperAxisLimit As Double
+        Dim UpperBound As Double
+        Dim ValueFormat As String
+        Dim VariableCount As Integer
+        Dim Variables As Double
+        Dim WeibullGroup() As Double
+        Dim WeibullGroupIdx As Integer
+        Dim WeibullGroups() As Double
+        Dim WeightMode As Integer
+        Dim WtyGr As Integer
+        Dim XMax As Double
+        Dim XMin As Double
+        Dim ZeroTime As Double
+        Dim ZeroTimeValue As Double
+        Dim ZValue As Double
+
+        Friend Function Clone() As Object Implements System.ICloneable.Clone
+            Dim c As AnalysisData = Me
+            If CensorValues IsNot Nothing Then c.CensorValues = CType(CensorValues.Clone, String())
+            If EventNames IsNot Nothing Then c.EventNames = CType(EventNames.Clone, String())
+            If Group IsNot Nothing Then
+                c.Group = CType(Group.Clone, WeibullGroupType())
+                For i As Integer = 0 To Group.Length - 1
+                    c.Group(i) = CType(Group(i).Clone, WeibullGroupType)
+                Next
+            End If
+            If Groups IsNot Nothing Then
+                c.Groups = CType(Groups.Clone, WeibullGroupType())
+                For i As Integer = 0 To Groups.Length - 1
+                    c.Groups(i) = CType(Groups(i).Clone, WeibullGroupType)
+                Next
+            End If
+            If InputValues IsNot Nothing Then c.InputValues = CType(InputValues.Clone, Double())
+            If P1DX IsNot Nothing Then c.P1DX = CType(P1DX.Clone, Double())
+            If PercentileProbabilities IsNot Nothing Then c.PercentileProbabilities = CType(PercentileProbabilities.Clone, Double())
+            If PercentileProbs IsNot Nothing Then c.PercentileProbs = CType(PercentileProbs.Clone, Double())
+            If Percentiles IsNot Nothing Then c.Percentiles = CType(Percentiles.Clone, Double())
+            If PercentileValues IsNot Nothing Then c.PercentileValues = CType(PercentileValues.Clone, Integer())
+            If Probabilities IsNot Nothing Then c.Probabilities = CType(Probabilities.Clone, Double())
+            If ReliabilityTimes IsNot Nothing Then c.ReliabilityTimes = CType(ReliabilityTimes.Clone, Double())
+            If RelTimes IsNot Nothing Then c.RelTimes = CType(RelTimes.Clone, Double())
+            If TimeFractions IsNot Nothing Then c.TimeFractions = CType(TimeFractions.Clone, Double())
+            If Times IsNot Nothing Then c.Times = CType(Times.Clone, Double())
+            If WeibullGroup IsNot Nothing Then c.WeibullGroup = CType(WeibullGroup.Clone, Double())
+            If WeibullGroups IsNot Nothing Then c.WeibullGroups = CType(WeibullGroups.Clone, Double())
+            Return c
+        End Function
+    End Structure
+
+    <Serializable()> Public Structure BinClusterRow
+        Dim Estimates() As Double
+        Dim FactorValues() As Double
+        Dim Labels() As Double
+        Dim LowerLimits() As Double
+        Dim Means() As Double
+        Dim PrimaryCluster As Double
+        Dim SecondaryCluster As Double
+        Dim StdErrors() As Double
+        Dim UpperLimits() As Double
+        Dim Variances() As Double
+    End Structure
+
+    <Serializable()> Public Structure BinClusType
+        Dim CIP() As Double
+        Dim P() As Double
+        Dim SDP() As Double
+        Dim VarP() As Double
+    End Structure
+
+    <Serializable()> Public Structure BootDetailType
+        Dim LCL() As Double
+        Dim Max As Double
+        Dim Mean As Double
+        Dim Min As Double
+        Dim S As Double
+        Dim UCL() As Double
+        Dim Value As Double
+        Dim X() As Double
+    End Structure
+
+    <Serializable()> Public Structure CensorRegType : Implements ICloneable
+        Dim Ave() As Double
+        Dim B() As Double
+        Dim CFail As String
+        Dim CInterval As String
+        Dim CLAlpha As Double
+        Dim CLeft As String
+        Dim CRight As String
+        Dim distribution As Integer
+        Dim IntervalVar As Integer
+        Dim iter As Integer
+        Dim Lambda As Double
+        Dim LogFlag As Integer
+        Dim LogLikelihood As Double
+        Dim MaxIters As Integer
+        Dim MaxStress As Double
+        Dim MinRelChange As Double
+        Dim MinStress As Double
+        Dim MP As Double
+        Dim N As Integer
+        Dim NumIntCensorRows As Double
+        Dim NumLeftCensorRows As Double
+        Dim NumPercentiles As Double
+        Dim NumRelTimes As Integer
+        Dim NumRowsCensor As Double
+        Dim NumRowsFail As Double
+        Dim NumRowsMissing As Double
+        Dim Nx1 As Integer
+        Dim Percentiles() As Double
+        Dim RelTimes() As Double
+        Dim RSquared As Double
+        Dim S As Double
+        Dim StressA As String
+        Dim StressB As Double
+        Dim StressVar As Integer
+        Dim Sts As Double
+        Dim SumCensorCount As Integer
+        Dim SumFailedCount As Integer
+        Dim SumIntCensorCount As Integer
+        Dim SumLeftCensorCount As Integer
+        Dim TMax As Double
+        Dim TMaxCensor As Double
+        Dim TMaxFail As Double
+        Dim TMaxICensor As Double
+        Dim TMaxLCensor As Double
+        Dim TMin As Double
+        Dim TMinCensor As Double
+        Dim TMinFail As Double
+        Dim TMinICensor As Double
+        Dim TMinLCensor As Double
+        Dim Vc(,) As Double
+        Dim XXInv(,) As Double
+
+        Friend Function Clone() As Object Implements System.ICloneable.Clone
+            Dim c As CensorRegType = Me
+            If Ave IsNot Nothing Then c.Ave = CType(Ave.Clone, Double())
+            If B IsNot Nothing Then c.B = CType(B.Clone, Double())
+            If Percentiles IsNot Nothing Then c.Percentiles = CType(Percentiles.Clone, Double())
+            If RelTimes IsNot Nothing Then c.RelTimes = CType(RelTimes.Clone, Double())
+            If Vc IsNot Nothing Then c.Vc = CType(Vc.Clone, Double(,))
+            If XXInv IsNot Nothing Then c.XXInv = CType(XXInv.Clone, Double(,))
+            Return c
+        End Function
+    End Structure
+
+    <Serializable()> Public Structure GroupData : Implements ICloneable
+        Dim AtRisk As Double
+        Dim CauseDeaths() As Double
+        Dim CensorCounts() As Double
+        Dim CumulativeIncidence() As Double
+        Dim Deaths As Double
+        Dim Events As Double
+        Dim GroupIndex As Integer
+        Dim GroupNum As Integer
+        Dim IncidenceLower() As Double
+        Dim IncidenceSE() As Double
+        Dim IncidenceUpper() As Double
+        Dim KMSurvival As Double
+        Dim LowerLimit() As Double
+        Dim PriorSurvival As Double
+        Dim Row As Integer
+        Dim Survival() As Double
+        Dim Time As Double
+        Dim Total As Double
+        Dim UpperLimit() As Double
+
+        Friend Function Clone() As Object Implements System.ICloneable.Clone
+            Dim c As GroupData = Me
+            If CauseDeaths IsNot Nothing Then c.CauseDeaths = CType(CauseDeaths.Clone, Double())
+            If CensorCounts IsNot Nothing Then c.CensorCounts = CType(CensorCounts.Clone, Double())
+            If CumulativeIncidence IsNot Nothing Then c.CumulativeIncidence = CType(CumulativeIncidence.Clone, Double())
+            If IncidenceLower IsNot Nothing Then c.IncidenceLower = CType(IncidenceLower.Clone, Double())
+            If IncidenceSE IsNot Nothing Then c.IncidenceSE = CType(IncidenceSE.Clone, Double())
+            If IncidenceUpper IsNot Nothing Then c.IncidenceUpper = CType(IncidenceUpper.Clone, Double())
+            If LowerLimit IsNot Nothing Then c.LowerLimit = CType(LowerLimit.Clone, Double())
+            If Survival IsNot Nothing Then c.Survival = CType(Survival.Clone, Double())
+            If UpperLimit IsNot Nothing Then c.UpperLimit = CType(UpperLimit.Clone, Double())
+            Return c
+        End Function
+    End Structure
+
+    <Serializable()> Public Structure GroupStatistics
+        Dim Angle1 As Double
+        Dim Angle2 As Double
+        Dim AngularDeviation As Double
+        Dim BimodalProb As Double
+        Dim BimodalTest As Double
+        Dim BL As Double
+        Dim BR As Double
+        Dim CircularStdDev As Double
+        Dim CircularVariance As Double
+        Dim CL As Double
+        Dim ConcentrationTest As TestResultType
+        Dim Cos0 As Double
+        Dim Cos2 As Double
+        Dim CosSum As Double
+        Dim Count As Double
+        Dim CR As Double
+        Dim DirectionLimits As ConfidenceLimits.ConLimType
+        Dim DirectionLimits2 As ConfidenceLimits.ConLimType
+        Dim Dispersion As Double
+        Dim EndAngle As Double
+        Dim Estimate As ConfidenceLimits.ConLimType
+        Dim FirstTest As TestResultType
+        Dim FourthTest As TestResultType
+        Dim GroupValue As Double
+        Dim Kappa As Double
+        Dim KappaCorrected As Double
+        Dim KappaLimits As ConfidenceLimits.ConLimType
+        Dim KuiperProb As Double
+        Dim KuiperV As Double
+        Dim Kurtosis As Double
+        Dim LinearTest As TestResultType
+        Dim LowerBound1 As Double
+        Dim LowerBound2 As Double
+        Dim MeanAngle As ConfidenceLimits.ConLimType
+        Dim MeanCos As Double
+        Dim MeanDirection As Double
+        Dim MeanDirection2 As Double
+        Dim MeanLength As ConfidenceLimits.ConLimType
+        Dim MeanResultant As Double
+        Dim MeanSin As Double
+        Dim MedianDirection As Double
+        Dim MN As Double
+        Dim MX As Double
+        Dim ParagraphValues As Double
+        Dim Power As Double
+        Dim ProbLevel As Double
+        Dim RayleighTest As TestResultType
+        Dim RayleighZ As Double
+        Dim RayleighZ2 As Double
+        Dim RayleighZ2Prob As Double
+        Dim RayleighZProb As Double
+        Dim RBar As Double
+        Dim RBarCopy As Double
+        Dim ResultantLength As Double
+        Dim ResultantLength0 As Double
+        Dim ResultantLength2 As Double
+        Dim SecondTest As TestResultType
+        Dim Sin0 As Double
+        Dim Sin2 As Double
+        Dim SinSum As Double
+        Dim Skewness As Double
+        Dim StartAngle As Double
+        Dim Stat1 As Double
+        Dim Stat2 As Double
+        Dim Stat3 As Double
+        Dim Stat4 As Double
+        Dim Stat5 As Double
+        Dim Stat6 As Double
+        Dim Stat7 As Double
+        Dim Statistic1 As ConfidenceLimits.ConLimType
+        Dim Statistic2 As ConfidenceLimits.ConLimType
+        Dim Statistic3 As ConfidenceLimits.ConLimType
+        Dim Statistic4 As ConfidenceLimits.ConLimType
+        Dim Statistic5 As Double
+        Dim Statistic6 As Double
+        Dim TB0 As Double
+        Dim Test As TestResultType
+        Dim Test1Prob As Double
+        Dim Test1Value As Double
+        Dim Test2Prob As Double
+        Dim Test2Value As Double
+        Dim Test3Prob As Double
+        Dim Test3Value As Double
+        Dim TestStatistic As Double
+        Dim ThirdTest As TestResultType
+        Dim UpperBound1 As Double
+        Dim UpperBound2 As Double
+        Dim VonMisesU2 As Double
+        Dim VonMisesU2Prob As Double
+        Dim WatsonTest As TestResultType
+        Dim WatsonU2 As Double
+        Dim WatsonU2Prob As Double
+        Dim ZTest As TestResultType
+    End Structure
+
+    <Serializable()> Public Structure HypoType
+        Dim Prob As Double
+        Dim Prob1 As Integer
+        Dim Prob2 As Integer
+        Dim Ts As Double
+        Dim TS1 As Double
+        Dim TS2 As Double
+    End Structure
+
+    <Serializable()> Public Structure LRBootType
+    End Structure
+
+    <Serializable()> Public Structure MLObsType : Implements ICloneable
+        Dim CI() As Double
+        Dim DFBeta(,) As Double
+        Dim DFC() As Double
+        Dim DFCBar() As Double
+        Dim DFChi2() As Double
+        Dim DFDev() As Double
+        Dim FMissing As Integer
+        Dim Hat() As Double
+        Dim Mj As Double
+        Dim Nrows As Integer
+        Dim Pred() As ConfidenceLimits.ConLimType
+        Dim PredGroup As Double
+        Dim Resid() As Double
+        Dim ResidD As Double
+        Dim ResidP As Double
+        Dim Row As Integer
+        Dim Rows() As Integer
+        Dim Score() As ConfidenceLimits.ConLimType
+        Dim Used As Integer
+        Dim Validate As Integer
+        Dim Vld() As Integer
+        Dim Weight As Double
+        Dim Weights() As Double
+        Dim X() As Double
+        Dim Xd() As Double
+        Dim YMissing As Integer
+
+        Friend Function Clone() As Object Implements System.ICloneable.Clone
+            Dim c As MLObsType = Me
+            If CI IsNot Nothing Then c.CI = CType(CI.Clone, Double())
+            If DFBeta IsNot Nothing Then c.DFBeta = CType(DFBeta.Clone, Double(,))
+            If DFC IsNot Nothing Then c.DFC = CType(DFC.Clone, Double())
+            If DFCBar IsNot Nothing Then c.DFCBar = CType(DFCBar.Clone, Double())
+            If DFChi2 IsNot Nothing Then c.DFChi2 = CType(DFChi2.Clone, Double())
+            If DFDev IsNot Nothing Then c.DFDev = CType(DFDev.Clone, Double())
+            If Hat IsNot Nothing Then c.Hat = CType(Hat.Clone, Double())
+            If Pred IsNot Nothing Then c.Pred = CType(Pred.Clone, ConfidenceLimits.ConLimType())
+            If Resid IsNot Nothing Then c.Resid = CType(Resid.Clone, Double())
+            If Rows IsNot Nothing Then c.Rows = CType(Rows.Clone, Integer())
+            If Score IsNot Nothing Then c.Score = CType(Score.Clone, ConfidenceLimits.ConLimType())
+            If Vld IsNot Nothing Then c.Vld = CType(Vld.Clone, Integer())
+            If Weights IsNot Nothing Then c.Weights = CType(Weights.Clone, Double())
+            If X IsNot Nothing Then c.X = CType(X.Clone, Double())
+            If Xd IsNot Nothing Then c.Xd = CType(Xd.Clone, Double())
+            Return c
+        End Function
+    End Structure
+
+    <Serializable()> Public Structure ObservationRecord
+        Dim A16 As MLObsType
+        Dim Actual As Double
+        Dim ActualValue As Double
+        Dim ActualY As Double
+        Dim Data As MLObsType
+        Dim DesignColumns As MLObsType
+        Dim DfBeta As Double
+        Dim Diag As RowFitType
+        Dim DifAsRowVPY As Double
+        Dim Distance As Double
+        Dim Estimate As Double
+        Dim Fit As RowFitType
+        Dim Inputs As MLObsType
+        Dim Interval As RowFitType
+        Dim MLObs As MLObsType
+        Dim Obs As MLObsType
+        Dim Observation As MLObsType
+        Dim Observations As MLObsType
+        Dim Other As Double
+        Dim pra As Double
+        Dim Pred As RowFitType
+        Dim Predicted As Double
+        Dim PredictedValue As Double
+        Dim Predictors As MLObsType
+        Dim Probability As Double
+        Dim RawRowData As RowFitType
+        Dim Result As Double
+        Dim RobPredSE As Double
+        Dim RobustWeight As Double
+        Dim Transformed As Double
+        Dim VarValue As Double
+        Dim X As MLObsType
+        Dim XValue As Double
+        Dim Y As Double
+        Dim YHat As Double
+        Dim YValue As Double
+    End Structure
+
+    <Serializable()> Public Structure ObservationRow
+        Dim Censor As Double
+        Dim CensorCode As Integer
+        Dim CensorStatus As Integer
+        Dim CensorType As Integer
+        Dim Freq As Double
+        Dim Frequency As Double
+        Dim Label As String
+        Dim R_Orig As Integer
+        Dim RowLabel As String
+        Dim SubjectFlag As Integer
+    End Structure
+
+    <Serializable()> Public Structure PairStatistics
+        Dim Correlation As Double
+        Dim CosX As Double
+        Dim CosY As Double
+        Dim Count As Double
+        Dim MeanX As Double
+        Dim MeanY As Double
+        Dim ObservationRow3 As Double
+        Dim Prob As Double
+        Dim Probability As Double
+        Dim RValue As Double
+        Dim SinX As Double
+        Dim SinY As Double
+        Dim Statistic As Double
+        Dim SumXX As Double
+        Dim SumXXYY As Double
+        Dim SumXY As Double
+        Dim SumYY As Double
+        Dim Value As Double
+        Dim YValue As Double
+        Dim ZValue As Double
+    End Structure
+
+    <Serializable()> Public Structure PoisSSDetType
+        Dim Action As Integer
+        Dim LogLike As Double
+        Dim MX As Integer
+        Dim NumTerms As Integer
+        Dim Varin As Integer
+        Dim VarOut As Integer
+    End Structure
+
+    <Serializable()> Public Structure PoisSSSumType
+        Dim LogLike As Double
+        Dim NumTerms As Integer
+        Dim NumXs As Integer
+    End Structure
+
+    <Serializable()> Public Structure RegressionData
+        Dim Coefficients() As Double
+        Dim Degree As Integer
+        Dim Nxy As Integer
+    End Structure
+
+    <Serializable()> Public Structure RoseDataType : Implements ICloneable
+        Dim Cos As Double
+        Dim Cos0 As Double
+        Dim CosOff As Double
+        Dim Count As Double
+        Dim Degree As Double
+        Dim Group As Double
+        Dim Radian As Double
+        Dim Sin As Double
+        Dim Sin0 As Double
+        Dim SinOff As Double
+        Dim Value As Double
+
+        Friend Function Clone() As Object Implements System.ICloneable.Clone
+            Dim c As RoseDataType = Me
+            Return c
+        End Function
+    End Structure
+
+    <Serializable()> Public Structure RoseType : Implements ICloneable
+        Dim CAlpha As Integer
+        Dim CAlphaStr As String
+        Dim CircleRefPosition As Double
+        Dim ClockWise As Double
+        Dim DataType As Integer
+        Dim Deg0 As Double
+        Dim Deg360 As Double
+        Dim Factor As Double
+        Dim FTest() As Double
+        Dim FTestProb() As Double
+        Dim GroupType As Integer
+        Dim GroupVar As Integer
+        Dim HeadingGrp As Double
+        Dim HeadingVar As String
+        Dim HistoRadius As Double
+        Dim Kappa0 As Double
+        Dim KappaProb() As Double
+        Dim KappaTest() As Double
+        Dim MaxCount As Double
+        Dim MaxPCount As Double
+        Dim MaxPGCount As Double
+        Dim N As Double
+        Dim NRowsAll As Integer
+        Dim NumGroups As Double
+        Dim NumPairs As Integer
+        Dim NumPetals As Double
+        Dim NumPositions As Integer
+        Dim NumRows As Double
+        Dim NumYs As Integer
+        Dim Offset As Double
+        Dim PetalSpace As Double
+        Dim PlotObjects As Integer
+        Dim RoseRadius As Double
+        Dim ShowCorr As Boolean
+        Dim ShowMeans As Integer
+        Dim ShowNotes As Integer
+        Dim Theta0 As Double
+        Dim Theta0R As Double
+        Dim USProb() As Double
+        Dim USValue() As Double
+
+        Friend Function Clone() As Object Implements System.ICloneable.Clone
+            Dim c As RoseType = Me
+            If FTest IsNot Nothing Then c.FTest = CType(FTest.Clone, Double())
+            If FTestProb IsNot Nothing Then c.FTestProb = CType(FTestProb.Clone, Double())
+            If KappaProb IsNot Nothing Then c.KappaProb = CType(KappaProb.Clone, Double())
+            If KappaTest IsNot Nothing Then c.KappaTest = CType(KappaTest.Clone, Double())
+            If USProb IsNot Nothing Then c.USProb = CType(USProb.Clone, Double())
+            If USValue IsNot Nothing Then c.USValue = CType(USValue.Clone, Double())
+            Return c
+        End Function
+    End Structure
+
+    <Serializable()> Public Structure RowFitType
+        Dim Actual As Double
+        Dim ActualMinusR As Double
+        Dim AlternateBounds As ConfidenceLimits.ConLimType
+        Dim BaselineTerm As ConfidenceLimits.ConLimType
+        Dim cd As Double
+        Dim Change As Double
+        Dim Coefficient As Double
+        Dim Confidence As ConfidenceLimits.ConLimType
+        Dim CookD As Double
+        Dim CooksD As Double
+        Dim CovRatio As Double
+        Dim cv As Double
+        Dim DelStudRes As Double
+        Dim DFBet() As Double
+        Dim DFBeta As Double
+        Dim DfBetas() As Double
+        Dim Dffits As Double
+        Dim DFits As Double
+        Dim Diagnostic1 As Double
+        Dim Diagnostic2 As Double
+        Dim Diagnostic3 As Double
+        Dim Diagnostic4 As Double
+        Dim DiffB As Double
+        Dim DiffP As Double
+        Dim DiffY As Double
+        Dim Estimate As Double
+        Dim FitStdError As Double
+        Dim Fitted As Double
+        Dim Hat As Integer
+        Dim HatDiag As Integer
+        Dim HatDiagonal As Double
+        Dim IMCorr As Double
+        Dim Leverage As Double
+        Dim Mean As Double
+        Dim MeanCI As ConfidenceLimits.ConLimType
+        Dim MeanLimits As ConfidenceLimits.ConLimType
+        Dim Measure1 As Double
+        Dim Measure2 As Double
+        Dim Measure3 As Double
+        Dim Measure4 As Double
+        Dim Observed As Double
+        Dim ObservedValue As Double
+        Dim Pred As Double
+        Dim PredCI As ConfidenceLimits.ConLimType
+        Dim Predicted As Double
+        Dim Prediction As ConfidenceLimits.ConLimType
+        Dim PredLimits As ConfidenceLimits.ConLimType
+        Dim PressResid As Double
+        Dim PressResidual As Double
+        Dim pry As Double
+        Dim Res As Double
+        Dim Resid As Double
+        Dim Residual As Double
+        Dim ResidualVariance As Integer
+        Dim RStud As Double
+        Dim RStudent As Double
+        Dim SE As Double
+        Dim Sres As Double
+        Dim StandardizedResidual As Double
+        Dim StdError As Double
+        Dim StdResidual As Double
+        Dim StudentizedResid As Integer
+        Dim StudentizedResidual As Double
+        Dim StudentResid As Double
+        Dim StudentResidual As Double
+        Dim StudRes As Double
+        Dim TestStatistic As Double
+        Dim TolXi As Double
+        Dim Var As Integer
+        Dim Variance As Double
+        Dim VarStab As Double
+        Dim WeightedResid As Double
+        Dim Y As Double
+        Dim Yhat As Double
+        Dim ZPred As Double
+    End Structure
+
+    <Serializable()> Public Structure TestResultType
+        Dim Prob As Double
+        Dim Prob1 As Double
+        Dim Prob2 As Double
+        Dim Value As Double
+    End Structure
+
+    <Serializable()> Public Structure WeibullGroupType : Implements ICloneable
+        Dim CensorType As Integer
+        Dim Label As String
+        Dim LogLikelihood As Double
+        Dim MeanCensorTime As Double
+        Dim MeanFailedTime As Double
+        Dim N As Double
+        Dim NumFailCensorRows As Double
+        Dim NumIntCensorRows As Double
+        Dim NumLeftCensorRows As Double
+        Dim NumRightCensorRows As Double
+        Dim NumRows() As Integer
+        Dim NumRowsCensor As Integer
+        Dim NumRowsFail As Integer
+        Dim NumRowsTotal As Integer
+        Dim Nxy As Integer
+        Dim SigmaFailedTime As Double
+        Dim SumCensorCount As Double
+        Dim SumCensorTime As Double
+        Dim SumCount() As Double
+        Dim SumFailCensorCount As Double
+        Dim SumFailedCount As Double
+        Dim SumFailedTime As Double
+        Dim SumIntCensorCount As Double
+        Dim SumLeftCensorCount As Double
+        Dim SumRightCensorCount As Double
+        Dim SumTotalCount As Double
+        Dim TCount As Double
+        Dim TMax As Double
+        Dim TMaxCensor As Double
+        Dim TMaxFail As Double
+        Dim TMaxFCensor As Double
+        Dim TMaxICensor As Double
+        Dim TMaxLCensor As Double
+        Dim TMaxRCensor As Double
+        Dim TMin As Double
+        Dim TMinCensor As Double
+        Dim TMinFail As Double
+        Dim TMinFCensor As Double
+        Dim TMinICensor As Double
+        Dim TMinLCensor As Double
+        Dim TMinRCensor As Double
+        Dim TMn() As Double
+        Dim TMx() As Double
+        Dim wMLE As WeibullParmsType
+        Dim wPP As WeibullParmsType
+
+        Friend Function Clone() As Object Implements System.ICloneable.Clone
+            Dim c As WeibullGroupType = Me
+            If NumRows IsNot Nothing Then c.NumRows = CType(NumRows.Clone, Integer())
+            If SumCount IsNot Nothing Then c.SumCount = CType(SumCount.Clone, Double())
+            If TMn IsNot Nothing Then c.TMn = CType(TMn.Clone, Double())
+            If TMx IsNot Nothing Then c.TMx = CType(TMx.Clone, Double())
+            c.wMLE = CType(wMLE.Clone, WeibullParmsType)
+            c.wPP = CType(wPP.Clone, WeibullParmsType)
+            Return c
+        End Function
+    End Structure
+
+    <Serializable()> Public Structure WeibullLikelihoodType : Implements ICloneable
+        Dim B() As Double
+        Dim Likelihood As Double
+
+        Friend Function Clone() As Object Implements System.ICloneable.Clone
+            Dim c As WeibullLikelihoodType = Me
+            If B IsNot Nothing Then c.B = CType(B.Clone, Double())
+            Return c
+        End Function
+    End Structure
+
+    <Serializable()> Public Structure WeibullParmsType : Implements ICloneable
+        Dim A As Double
+        Dim B(,) As Double
+        Dim B1 As Double
+        Dim DeIters As Integer
+        Dim F2Int(,) As Double
+        Dim F3Int(,) As Double
+        Dim iter As Integer
+        Dim LogLikelihood As Double
+        Dim M As Integer
+        Dim Mean As Double
+        Dim median As Double
+        Dim Mode As Double
+        Dim MxLike As WeibullLikelihoodType
+        Dim NwIters As Integer
+        Dim NwRestarts As Integer
+        Dim P As ConfidenceLimits.ConLimType
+        Dim Percentile() As ConfidenceLimits.ConLimType
+        Dim Q As ConfidenceLimits.ConLimType
+        Dim Reliability() As ConfidenceLimits.ConLimType
+        Dim Scale As ConfidenceLimits.ConLimType
+        Dim Shape As ConfidenceLimits.ConLimType
+        Dim Threshold As ConfidenceLimits.ConLimType
+        Dim Variance As Double
+        Dim Vc(,) As Double
+        Dim Vc1(,) As Double
+
+        Friend Function Clone() As Object Implements System.ICloneable.Clone
+            Dim c As WeibullParmsType = Me
+            If B IsNot Nothing Then c.B = CType(B.Clone, Double(,))
+            If F2Int IsNot Nothing Then c.F2Int = CType(F2Int.Clone, Double(,))
+            If F3Int IsNot Nothing Then c.F3Int = CType(F3Int.Clone, Double(,))
+            c.MxLike = CType(MxLike.Clone, WeibullLikelihoodType)
+            If Percentile IsNot Nothing Then c.Percentile = CType(Percentile.Clone, ConfidenceLimits.ConLimType())
+            If Reliability IsNot Nothing Then c.Reliability = CType(Reliability.Clone, ConfidenceLimits.ConLimType())
+            If Vc IsNot Nothing Then c.Vc = CType(Vc.Clone, Double(,))
+            If Vc1 IsNot Nothing Then c.Vc1 = CType(Vc1.Clone, Double(,))
+            Return c
+        End Function
+    End Structure
+
+    <Serializable()> Public Structure WeibullRowType : Implements ICloneable
+        Dim Censor As Integer
+        Dim Count As Double
+        Dim Group As Integer
+        Dim GroupNum As Integer
+        Dim Hazard() As ConfidenceLimits.ConLimType
+        Dim Rank As Double
+        Dim ReverseRank As Double
+        Dim Row As Integer
+        Dim SortRow As Integer
+        Dim SurvivalCL() As ConfidenceLimits.ConLimType
+        Dim Time As Double
+        Dim Time0 As Double
+        Dim X As Double
+        Dim Y As Double
+
+        Friend Function Clone() As Object Implements System.ICloneable.Clone
+            Dim c As WeibullRowType = Me
+            If Hazard IsNot Nothing Then c.Hazard = CType(Hazard.Clone, ConfidenceLimits.ConLimType())
+            If SurvivalCL IsNot Nothing Then c.SurvivalCL = CType(SurvivalCL.Clone, ConfidenceLimits.ConLimType())
+            Return c
+        End Function
+    End Structure
+
+End Class
+End Namespace
