@@ -1,7 +1,18 @@
 Namespace Reporting
 Partial Module CategoryModels
 
-    <Serializable()> Structure AdjustedPairType
+    <Serializable()> Structure AdjustedPairType : Implements ICloneable
+        Dim Adjusted As LSMeanType
+        Dim DesignColumns As PoissonModels.MLObsType
+        Dim Unadjusted As LSMeanType
+
+        Friend Function Clone() As Object Implements System.ICloneable.Clone
+            Dim cloned As AdjustedPairType = Me
+            cloned.Adjusted = CType(Adjusted.Clone, LSMeanType)
+            cloned.DesignColumns = CType(DesignColumns.Clone, PoissonModels.MLObsType)
+            cloned.Unadjusted = CType(Unadjusted.Clone, LSMeanType)
+            Return cloned
+        End Function
     End Structure
 
     Public Enum AdjustmentMethod
@@ -24,14 +35,8 @@ Partial Module CategoryModels
         Dunnett = 4
     End Enum
 
-    <Serializable()> Structure CategoryLevelType : Implements ICloneable
+    <Serializable()> Structure CategoryLevelType
         Dim MT As LSMeanType
-
-        Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As CategoryLevelType = Me
-            c.MT = CType(MT.Clone, LSMeanType)
-            Return c
-        End Function
     End Structure
 
     Public Enum CellKind
@@ -48,9 +53,9 @@ Partial Module CategoryModels
         Dim Result As LSMeanType
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As ComparisonCellType = Me
-            c.Result = CType(Result.Clone, LSMeanType)
-            Return c
+            Dim cloned As ComparisonCellType = Me
+            cloned.Result = CType(Result.Clone, LSMeanType)
+            Return cloned
         End Function
     End Structure
 
@@ -60,56 +65,96 @@ Partial Module CategoryModels
         Dim Stats As LSMeanType
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As ComparisonRowType = Me
-            c.AdjustedStats = CType(AdjustedStats.Clone, LSMeanType)
-            c.CI = CType(CI.Clone, LSMeanType)
-            c.Stats = CType(Stats.Clone, LSMeanType)
-            Return c
+            Dim cloned As ComparisonRowType = Me
+            cloned.AdjustedStats = CType(AdjustedStats.Clone, LSMeanType)
+            cloned.CI = CType(CI.Clone, LSMeanType)
+            cloned.Stats = CType(Stats.Clone, LSMeanType)
+            Return cloned
         End Function
     End Structure
 
     <Serializable()> Structure ComparisonSet : Implements ICloneable
         Dim CellCount As Integer
         Dim Cells() As ComparisonCellType
-        Dim Contrast As ContrastSetType
+        Dim Contrast() As ContrastSetType
         Dim ControlIndex() As Integer
-        Dim CtrlDiff As AdjustedPairType
-        Dim Kind As CellKind
+        Dim CtrlDiff() As AdjustedPairType
+        Dim Kind As Integer
         Dim LenCI As Integer
-        Dim LSDiff As AdjustedPairType
-        Dim MeanValues As MeanValuesType
+        Dim LSDiff() As AdjustedPairType
+        Dim MeanValues() As MeanValuesType
         Dim Name As String
-        Dim NCtrlDiff As Double
-        Dim NLSDiff As Double
-        Dim NumCols As Double
-        Dim NumContrast As Double
+        Dim NCtrlDiff As Integer
+        Dim NLSDiff As Integer
+        Dim NumCols As Integer
+        Dim NumContrast As Integer
         Dim NumText As String
-        Dim RowCount As Double
+        Dim RowCount As Integer
         Dim Rows() As ComparisonRowType
         Dim TermCase As CellKind
         Dim Title As String
         Dim VarId() As Integer
-        Dim VarNos() As Double
+        Dim VarNos() As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As ComparisonSet = Me
+            Dim cloned As ComparisonSet = Me
             If Cells IsNot Nothing Then
-                c.Cells = CType(Cells.Clone, ComparisonCellType())
-                For i As Integer = 0 To Cells.Length - 1
-                    c.Cells(i) = CType(Cells(i).Clone, ComparisonCellType)
+                cloned.Cells = CType(Cells.Clone, ComparisonCellType())
+                For index As Integer = 0 To Cells.Length - 1
+                    cloned.Cells(index) = CType(Cells(index).Clone, ComparisonCellType)
                 Next
             End If
-            If ControlIndex IsNot Nothing Then c.ControlIndex = CType(ControlIndex.Clone, Integer())
+            If Contrast IsNot Nothing Then
+                cloned.Contrast = CType(Contrast.Clone, ContrastSetType())
+                For index As Integer = 0 To Contrast.Length - 1
+                    cloned.Contrast(index) = CType(Contrast(index).Clone, ContrastSetType)
+                Next
+            End If
+            If ControlIndex IsNot Nothing Then cloned.ControlIndex = CType(ControlIndex.Clone, Integer())
+            If CtrlDiff IsNot Nothing Then
+                cloned.CtrlDiff = CType(CtrlDiff.Clone, AdjustedPairType())
+                For index As Integer = 0 To CtrlDiff.Length - 1
+                    cloned.CtrlDiff(index) = CType(CtrlDiff(index).Clone, AdjustedPairType)
+                Next
+            End If
+            If LSDiff IsNot Nothing Then
+                cloned.LSDiff = CType(LSDiff.Clone, AdjustedPairType())
+                For index As Integer = 0 To LSDiff.Length - 1
+                    cloned.LSDiff(index) = CType(LSDiff(index).Clone, AdjustedPairType)
+                Next
+            End If
+            If MeanValues IsNot Nothing Then
+                cloned.MeanValues = CType(MeanValues.Clone, MeanValuesType())
+                For index As Integer = 0 To MeanValues.Length - 1
+                    cloned.MeanValues(index) = CType(MeanValues(index).Clone, MeanValuesType)
+                Next
+            End If
             If Rows IsNot Nothing Then
-                c.Rows = CType(Rows.Clone, ComparisonRowType())
-                For i As Integer = 0 To Rows.Length - 1
-                    c.Rows(i) = CType(Rows(i).Clone, ComparisonRowType)
+                cloned.Rows = CType(Rows.Clone, ComparisonRowType())
+                For index As Integer = 0 To Rows.Length - 1
+                    cloned.Rows(index) = CType(Rows(index).Clone, ComparisonRowType)
                 Next
             End If
-            If VarId IsNot Nothing Then c.VarId = CType(VarId.Clone, Integer())
-            If VarNos IsNot Nothing Then c.VarNos = CType(VarNos.Clone, Double())
-            Return c
+            If VarId IsNot Nothing Then cloned.VarId = CType(VarId.Clone, Integer())
+            If VarNos IsNot Nothing Then cloned.VarNos = CType(VarNos.Clone, Integer())
+            Return cloned
         End Function
+
+        ''' <summary>
+        ''' Appends contrast NumContrast + 1 with its label, level values and level indices (the
+        ''' coefficients a design row must match); Nothing arrays stay Nothing.
+        ''' </summary>
+        Friend Sub AddContrast(ByVal label As String, ByVal levelValues() As Object, ByVal levelIndexes() As Integer)
+            NumContrast += 1
+            If Contrast Is Nothing Then ReDim Contrast(NumContrast) Else ReDim Preserve Contrast(NumContrast)
+            With Contrast(NumContrast)
+                .Label = label
+                .LSMean.Ls.Label = label
+                .NumRowsMdlxUsed = 0
+                If levelValues IsNot Nothing Then .Values = CType(levelValues.Clone, Object())
+                If levelIndexes IsNot Nothing Then .ContrastCoeff = CType(levelIndexes.Clone, Integer())
+            End With
+        End Sub
     End Structure
 
     <Serializable()> Structure CompStructureType
@@ -117,7 +162,7 @@ Partial Module CategoryModels
     End Structure
 
     <Serializable()> Structure CompType
-        Dim ArrayType As CellKind
+        Dim ArrayType As Integer
         Dim CompName As String
         Dim NumStrucLists As Integer
         Dim Strucaa() As CompStructureType
@@ -128,7 +173,24 @@ Partial Module CategoryModels
         Dim ConfLevel As Integer
     End Structure
 
-    <Serializable()> Structure ContrastSetType
+    <Serializable()> Structure ContrastSetType : Implements ICloneable
+        Dim ContrastCoeff() As Integer
+        Dim DesignColumns As PoissonModels.MLObsType
+        Dim Label As String
+        Dim LSMean As LSMeanType
+        Dim NumRowsMdlxUsed As Integer
+        Dim Pairs() As Double
+        Dim Values() As Object
+
+        Friend Function Clone() As Object Implements System.ICloneable.Clone
+            Dim cloned As ContrastSetType = Me
+            If ContrastCoeff IsNot Nothing Then cloned.ContrastCoeff = CType(ContrastCoeff.Clone, Integer())
+            cloned.DesignColumns = CType(DesignColumns.Clone, PoissonModels.MLObsType)
+            cloned.LSMean = CType(LSMean.Clone, LSMeanType)
+            If Pairs IsNot Nothing Then cloned.Pairs = CType(Pairs.Clone, Double())
+            If Values IsNot Nothing Then cloned.Values = CType(Values.Clone, Object())
+            Return cloned
+        End Function
     End Structure
 
     <Serializable()> Structure CountPairType
@@ -156,7 +218,7 @@ Partial Module CategoryModels
     <Serializable()> Structure DetailLevelType
         Dim Factor() As FactorLevelType
         Dim NumFactors As Integer
-        Dim SubHead As CellKind
+        Dim SubHead As Double
         Dim Variable As Double
     End Structure
 
@@ -225,12 +287,12 @@ Partial Module CategoryModels
         Dim GrandTotal As Double
         Dim Kappa As Double
         Dim LowerCount As Integer
-        Dim MaxN As Integer
+        Dim MaxN As Double
         Dim N11 As Double
         Dim N12 As Double
         Dim N21 As Double
         Dim N22 As Double
-        Dim nn As Integer
+        Dim nn As Double
         Dim NumDiff As Integer
         Dim Other1 As Double
         Dim Other2 As Double
@@ -262,7 +324,7 @@ Partial Module CategoryModels
 
     <Serializable()> Structure LevelRowsType
         Dim FacName As String
-        Dim NumTRows As Double
+        Dim NumTRows As Integer
         Dim TRows() As LevelRowType
     End Structure
 
@@ -275,8 +337,8 @@ Partial Module CategoryModels
         Dim Ls As LsLabelType
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As LinTestType = Me
-            Return c
+            Dim cloned As LinTestType = Me
+            Return cloned
         End Function
     End Structure
 
@@ -296,8 +358,8 @@ Partial Module CategoryModels
         Dim UCL As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As LSMeanType = Me
-            Return c
+            Dim cloned As LSMeanType = Me
+            Return cloned
         End Function
     End Structure
 
@@ -312,19 +374,19 @@ Partial Module CategoryModels
         Dim FVarNo As Double
         Dim FVars() As Factors.FactorType
         Dim InModel As String
-        Dim Intercept As Double
+        Dim Intercept As Integer
         Dim MaxColumnUsed As Integer
         Dim MaxOrder As Integer
         Dim MyType As Integer
-        Dim NoInt As Double
+        Dim NoInt As Integer
         Dim NumCatVarIdUsed As Integer
         Dim NumCXVars As Integer
         Dim NumFreqs As Integer
         Dim NumNXVars As Integer
-        Dim NumTerms As Double
+        Dim NumTerms As Integer
         Dim NumTVars As Integer
         Dim NumVars As Integer
-        Dim NumXs As Double
+        Dim NumXs As Integer
         Dim NumXVars As Integer
         Dim NumYVars As Integer
         Dim OutModel As String
@@ -347,42 +409,51 @@ Partial Module CategoryModels
         Dim YVars() As Factors.FactorType
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As MdlModelType = Me
+            Dim cloned As MdlModelType = Me
             If Cat IsNot Nothing Then
-                c.Cat = CType(Cat.Clone, MLCatType())
-                For i As Integer = 0 To Cat.Length - 1
-                    c.Cat(i) = CType(Cat(i).Clone, MLCatType)
+                cloned.Cat = CType(Cat.Clone, MLCatType())
+                For index As Integer = 0 To Cat.Length - 1
+                    cloned.Cat(index) = CType(Cat(index).Clone, MLCatType)
                 Next
             End If
-            If CatVarIdUsed IsNot Nothing Then c.CatVarIdUsed = CType(CatVarIdUsed.Clone, Integer())
-            If CVars IsNot Nothing Then c.CVars = CType(CVars.Clone, Factors.FactorType())
+            If CatVarIdUsed IsNot Nothing Then cloned.CatVarIdUsed = CType(CatVarIdUsed.Clone, Integer())
+            If CVars IsNot Nothing Then cloned.CVars = CType(CVars.Clone, Factors.FactorType())
             If df IsNot Nothing Then
-                c.df = CType(df.Clone, MLDFType())
-                For i As Integer = 0 To df.Length - 1
-                    c.df(i) = CType(df(i).Clone, MLDFType)
+                cloned.df = CType(df.Clone, MLDFType())
+                For index As Integer = 0 To df.Length - 1
+                    cloned.df(index) = CType(df(index).Clone, MLDFType)
                 Next
             End If
-            If FVars IsNot Nothing Then c.FVars = CType(FVars.Clone, Factors.FactorType())
+            If FVars IsNot Nothing Then cloned.FVars = CType(FVars.Clone, Factors.FactorType())
             If Terms IsNot Nothing Then
-                c.Terms = CType(Terms.Clone, MLTermType())
-                For i As Integer = 0 To Terms.Length - 1
-                    c.Terms(i) = CType(Terms(i).Clone, MLTermType)
+                cloned.Terms = CType(Terms.Clone, MLTermType())
+                For index As Integer = 0 To Terms.Length - 1
+                    cloned.Terms(index) = CType(Terms(index).Clone, MLTermType)
                 Next
             End If
-            If TVars IsNot Nothing Then c.TVars = CType(TVars.Clone, Factors.FactorType())
-            If Vars IsNot Nothing Then c.Vars = CType(Vars.Clone, Factors.FactorType())
-            If VLab IsNot Nothing Then c.VLab = CType(VLab.Clone, String())
-            If Vt IsNot Nothing Then c.Vt = CType(Vt.Clone, Double())
-            If XLab IsNot Nothing Then c.XLab = CType(XLab.Clone, String())
-            If XLab1 IsNot Nothing Then c.XLab1 = CType(XLab1.Clone, String())
-            If XLab2 IsNot Nothing Then c.XLab2 = CType(XLab2.Clone, String())
-            If XVars IsNot Nothing Then c.XVars = CType(XVars.Clone, Factors.FactorType())
-            If YVars IsNot Nothing Then c.YVars = CType(YVars.Clone, Factors.FactorType())
-            Return c
+            If TVars IsNot Nothing Then cloned.TVars = CType(TVars.Clone, Factors.FactorType())
+            If Vars IsNot Nothing Then cloned.Vars = CType(Vars.Clone, Factors.FactorType())
+            If VLab IsNot Nothing Then cloned.VLab = CType(VLab.Clone, String())
+            If Vt IsNot Nothing Then cloned.Vt = CType(Vt.Clone, Double())
+            If XLab IsNot Nothing Then cloned.XLab = CType(XLab.Clone, String())
+            If XLab1 IsNot Nothing Then cloned.XLab1 = CType(XLab1.Clone, String())
+            If XLab2 IsNot Nothing Then cloned.XLab2 = CType(XLab2.Clone, String())
+            If XVars IsNot Nothing Then cloned.XVars = CType(XVars.Clone, Factors.FactorType())
+            If YVars IsNot Nothing Then cloned.YVars = CType(YVars.Clone, Factors.FactorType())
+            Return cloned
         End Function
     End Structure
 
-    <Serializable()> Structure MeanValuesType
+    <Serializable()> Structure MeanValuesType : Implements ICloneable
+        Dim ProbValue As LSMeanType
+        Dim Stats As LSMeanType
+
+        Friend Function Clone() As Object Implements System.ICloneable.Clone
+            Dim cloned As MeanValuesType = Me
+            cloned.ProbValue = CType(ProbValue.Clone, LSMeanType)
+            cloned.Stats = CType(Stats.Clone, LSMeanType)
+            Return cloned
+        End Function
     End Structure
 
     <Serializable()> Structure MinMaxType : Implements ICloneable
@@ -392,31 +463,24 @@ Partial Module CategoryModels
         Dim Range As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As MinMaxType = Me
-            Return c
+            Dim cloned As MinMaxType = Me
+            Return cloned
         End Function
     End Structure
 
     <Serializable()> Structure MLCatType : Implements ICloneable
-        Dim C() As CategoryLevelType
+        Dim C() As Object
         Dim CI() As Integer
         Dim CIS() As Double
         Dim NumC As Integer
         Dim RefIndex As Integer
-        Dim [Type] As CellKind
-        Dim VLab As String
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As MLCatType = Me
-            If C IsNot Nothing Then
-                c.C = CType(C.Clone, CategoryLevelType())
-                For i As Integer = 0 To C.Length - 1
-                    c.C(i) = CType(C(i).Clone, CategoryLevelType)
-                Next
-            End If
-            If CI IsNot Nothing Then c.CI = CType(CI.Clone, Integer())
-            If CIS IsNot Nothing Then c.CIS = CType(CIS.Clone, Double())
-            Return c
+            Dim cloned As MLCatType = Me
+            If C IsNot Nothing Then cloned.C = CType(C.Clone, Object())
+            If CI IsNot Nothing Then cloned.CI = CType(CI.Clone, Integer())
+            If CIS IsNot Nothing Then cloned.CIS = CType(CIS.Clone, Double())
+            Return cloned
         End Function
     End Structure
 
@@ -431,26 +495,26 @@ Partial Module CategoryModels
         Dim LSMean() As LinTestType
         Dim Lvl() As Integer
         Dim NameLevels() As String
-        Dim NameVars() As String
+        Dim NameVars() As Double
         Dim NumVars As Integer
         Dim Term As Integer
         Dim [Type] As Integer
         Dim VarId() As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As MLDFType = Me
-            If df IsNot Nothing Then c.df = CType(df.Clone, Double())
+            Dim cloned As MLDFType = Me
+            If df IsNot Nothing Then cloned.df = CType(df.Clone, Double())
             If LSMean IsNot Nothing Then
-                c.LSMean = CType(LSMean.Clone, LinTestType())
-                For i As Integer = 0 To LSMean.Length - 1
-                    c.LSMean(i) = CType(LSMean(i).Clone, LinTestType)
+                cloned.LSMean = CType(LSMean.Clone, LinTestType())
+                For index As Integer = 0 To LSMean.Length - 1
+                    cloned.LSMean(index) = CType(LSMean(index).Clone, LinTestType)
                 Next
             End If
-            If Lvl IsNot Nothing Then c.Lvl = CType(Lvl.Clone, Integer())
-            If NameLevels IsNot Nothing Then c.NameLevels = CType(NameLevels.Clone, String())
-            If NameVars IsNot Nothing Then c.NameVars = CType(NameVars.Clone, String())
-            If VarId IsNot Nothing Then c.VarId = CType(VarId.Clone, Integer())
-            Return c
+            If Lvl IsNot Nothing Then cloned.Lvl = CType(Lvl.Clone, Integer())
+            If NameLevels IsNot Nothing Then cloned.NameLevels = CType(NameLevels.Clone, String())
+            If NameVars IsNot Nothing Then cloned.NameVars = CType(NameVars.Clone, Double())
+            If VarId IsNot Nothing Then cloned.VarId = CType(VarId.Clone, Integer())
+            Return cloned
         End Function
     End Structure
 
@@ -471,13 +535,13 @@ Partial Module CategoryModels
         Dim VarId() As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As MLTermType = Me
-            If df IsNot Nothing Then c.df = CType(df.Clone, Integer())
-            If SubTerms IsNot Nothing Then c.SubTerms = CType(SubTerms.Clone, Integer())
-            If Terms IsNot Nothing Then c.Terms = CType(Terms.Clone, Double())
-            c.TestInfo = CType(TestInfo.Clone, TermTestInfoType)
-            If VarId IsNot Nothing Then c.VarId = CType(VarId.Clone, Integer())
-            Return c
+            Dim cloned As MLTermType = Me
+            If df IsNot Nothing Then cloned.df = CType(df.Clone, Integer())
+            If SubTerms IsNot Nothing Then cloned.SubTerms = CType(SubTerms.Clone, Integer())
+            If Terms IsNot Nothing Then cloned.Terms = CType(Terms.Clone, Double())
+            cloned.TestInfo = CType(TestInfo.Clone, TermTestInfoType)
+            If VarId IsNot Nothing Then cloned.VarId = CType(VarId.Clone, Integer())
+            Return cloned
         End Function
     End Structure
 
@@ -487,7 +551,7 @@ Partial Module CategoryModels
     End Structure
 
     <Serializable()> Structure MultXType
-        Dim MultN As Double
+        Dim MultN As Integer
         Dim Rows() As ComparisonRowType
         Dim Title As String
     End Structure
@@ -584,8 +648,8 @@ Partial Module CategoryModels
         Dim BvsAGraphClrs As Double
         Dim c0006bcc391eef26445ef58c235fbf2e0 As Integer
         Dim c05782cb07ef4d8e6be644b36f6a87402 As Integer
-        Dim c060f26569ec977afd6a0c20c325a43a6 As Double
-        Dim c2364d1f0d2cf8f9a87ae2f4f1b5d1028 As Double
+        Dim c060f26569ec977afd6a0c20c325a43a6 As Integer
+        Dim c2364d1f0d2cf8f9a87ae2f4f1b5d1028 As Integer
         Dim c23782498bba95cec0c8d5e38b5318831 As Integer
         Dim c2cc7103d59b7f98b50c889bb99eb3998 As Integer
         Dim c324b5a93a2823916d1fb6ead8e773191 As Integer
@@ -593,9 +657,9 @@ Partial Module CategoryModels
         Dim c40264372bdfef5e36352a1746a609764 As Integer
         Dim c40ad80a7ba67d7e4a881062ac5852001 As Integer
         Dim c4769fc3994d145c5477fba2c19b6af88 As Integer
-        Dim c5a568cbe159aafb46b1913baf0574b44 As Double
+        Dim c5a568cbe159aafb46b1913baf0574b44 As Integer
         Dim c61e6b93fd1192f21ae3f039a08c1e3c7 As Integer
-        Dim c631f1f7157f2a9a80228cceff4d69fdb As Double
+        Dim c631f1f7157f2a9a80228cceff4d69fdb As Integer
         Dim c6d0904ec9e67cbc4d86e4546c4a588bf As Integer
         Dim c6f7086f250b6875b06ed751866e5284c As Integer
         Dim c707e1e12ab556973b91cae842d2b6573 As Integer
@@ -605,31 +669,31 @@ Partial Module CategoryModels
         Dim c8d03711ec30f119568d8d308ba71abf7 As Integer
         Dim c8db94bc641ff7676491e3d8d3f4be319 As Integer
         Dim c983c09b2583b5230b9ec292650216dab As Integer
-        Dim c988721a433dd1cc3b31e9b1db7d2c80d As Double
-        Dim c9d5242e1692986981eb826091e722908 As Double
+        Dim c988721a433dd1cc3b31e9b1db7d2c80d As Integer
+        Dim c9d5242e1692986981eb826091e722908 As Integer
         Dim ca012227bf09ff04f1fe323a28e304ac8 As Integer
         Dim cab7f978d03458bc2d5bd8810980214b6 As Integer
         Dim CaClrs As Double
-        Dim cb18cf0e64792c575ee9df6295df581d7 As Double
-        Dim cb1f5e7a4dc2bf75420f31e894d269207 As Double
+        Dim cb18cf0e64792c575ee9df6295df581d7 As Integer
+        Dim cb1f5e7a4dc2bf75420f31e894d269207 As Integer
         Dim cb27bfec6da973f30f30bca27bb2fed34 As Integer
         Dim cb45e009f80ad20b69efeea19d645a487 As Integer
         Dim cb780158390911074cf1528a5e7bddc12 As Integer
         Dim cb996eaed411814c3c4b05cfdbb5d1a14 As Integer
-        Dim cbecb62b07884bee5271475adb21e7cc7 As Double
-        Dim cc5ced84d05c4ed8b41e766cf05e09755 As Double
+        Dim cbecb62b07884bee5271475adb21e7cc7 As Integer
+        Dim cc5ced84d05c4ed8b41e766cf05e09755 As Integer
         Dim cd01a0d4f5b52e7f0460837ada5b1b83b As Integer
-        Dim cd5120978d5ec5bee295d5ef430e84515 As Double
-        Dim cd7608fc329de7adad6f4571a82cd7bcc As Double
+        Dim cd5120978d5ec5bee295d5ef430e84515 As Integer
+        Dim cd7608fc329de7adad6f4571a82cd7bcc As Integer
         Dim cd934bff63f9d80635c586303f029540c As Integer
         Dim cd988937fe40b2de69cf2b7ca13afb3d3 As Integer
         Dim cdae12603e7efb07cb582d545c5a4551e As Integer
         Dim cdc4b1b2accee68db23845acf9988a6be As Integer
-        Dim cde0cea0086047c5f7563ccb263948db1 As Double
+        Dim cde0cea0086047c5f7563ccb263948db1 As Integer
         Dim cdefd5d64f0fb4482c0bfc0f41283fdf1 As Integer
-        Dim ce00ee8455c140746115b80825a0023ac As Double
+        Dim ce00ee8455c140746115b80825a0023ac As Integer
         Dim ce2301b5be575944915bca95b9e27d0fe As HypothesisRowType
-        Dim ce95b6ead8e05cfe06f1e5eda9a5ab6c9 As Double
+        Dim ce95b6ead8e05cfe06f1e5eda9a5ab6c9 As Integer
         Dim ced2d0391d8d26a3094fccf5f3f2e600e As Integer
         Dim CellA As Double
         Dim CellB As Double
@@ -659,7 +723,7 @@ Partial Module CategoryModels
         Dim ColumnHeadingText As String
         Dim ColumnLabel1 As String
         Dim ColumnLabel2 As String
-        Dim ColumnLabelCount As Double
+        Dim ColumnLabelCount As Integer
         Dim ColumnNamesOne As Double
         Dim ColumnNamesTwo As Double
         Dim ColumnTitle As String
@@ -675,16 +739,16 @@ Partial Module CategoryModels
         Dim Correction As Double
         Dim CorrectionValue As String
         Dim Count As Double
-        Dim Count001 As Double
-        Dim Count002 As Double
+        Dim Count001 As Integer
+        Dim Count002 As Integer
         Dim Count003 As Integer
-        Dim Count004 As Double
-        Dim Count005 As Double
-        Dim Count006 As Double
-        Dim Count007 As Double
+        Dim Count004 As Integer
+        Dim Count005 As Integer
+        Dim Count006 As Integer
+        Dim Count007 As Integer
         Dim Count008 As Integer
-        Dim Count009 As Double
-        Dim Count010 As Double
+        Dim Count009 As Integer
+        Dim Count010 As Integer
         Dim Count011 As Integer
         Dim Count012 As Integer
         Dim Count013 As Integer
@@ -704,8 +768,8 @@ Partial Module CategoryModels
         Dim Count027 As Integer
         Dim Count028 As Integer
         Dim Count029 As Integer
-        Dim Count030 As Double
-        Dim Count031 As Double
+        Dim Count030 As Integer
+        Dim Count031 As Integer
         Dim Count032 As Integer
         Dim Count033 As Integer
         Dim Count034 As Integer
@@ -715,14 +779,14 @@ Partial Module CategoryModels
         Dim Count038 As Integer
         Dim Count039 As Integer
         Dim Count040 As Integer
-        Dim Count041 As Double
-        Dim Count042 As Double
-        Dim Count043 As Double
-        Dim Count044 As Double
-        Dim Count045 As Double
-        Dim Count046 As Double
-        Dim Count047 As Double
-        Dim Count048 As Double
+        Dim Count041 As Integer
+        Dim Count042 As Integer
+        Dim Count043 As Integer
+        Dim Count044 As Integer
+        Dim Count045 As Integer
+        Dim Count046 As Integer
+        Dim Count047 As Integer
+        Dim Count048 As Integer
         Dim Count049 As Integer
         Dim Count050 As Integer
         Dim Count051 As Integer
@@ -753,14 +817,14 @@ Partial Module CategoryModels
         Dim Count076 As Integer
         Dim Count077 As Integer
         Dim Count078 As Integer
-        Dim Count079 As Double
-        Dim Count080 As Double
-        Dim Count081 As Double
-        Dim Count082 As Double
-        Dim Count083 As Double
-        Dim Count084 As Double
-        Dim Count085 As Double
-        Dim Count086 As Double
+        Dim Count079 As Integer
+        Dim Count080 As Integer
+        Dim Count081 As Integer
+        Dim Count082 As Integer
+        Dim Count083 As Integer
+        Dim Count084 As Integer
+        Dim Count085 As Integer
+        Dim Count086 As Integer
         Dim Count087 As Integer
         Dim Count088 As Integer
         Dim Count089 As Integer
@@ -769,33 +833,33 @@ Partial Module CategoryModels
         Dim Count092 As Integer
         Dim Count093 As Integer
         Dim Count094 As Integer
-        Dim Count095 As Double
-        Dim Count096 As Double
+        Dim Count095 As Integer
+        Dim Count096 As Integer
         Dim Count097 As Integer
         Dim Count098 As Integer
         Dim Count099 As Integer
         Dim Count1 As String
         Dim Count100 As Integer
         Dim Count101 As Integer
-        Dim Count102 As Double
-        Dim Count103 As Double
+        Dim Count102 As Integer
+        Dim Count103 As Integer
         Dim Count104 As Integer
         Dim Count105 As Integer
-        Dim Count106 As Double
-        Dim Count107 As Double
+        Dim Count106 As Integer
+        Dim Count107 As Integer
         Dim Count108 As Integer
         Dim Count109 As Integer
         Dim Count11 As Integer
-        Dim Count110 As Double
-        Dim Count111 As Double
+        Dim Count110 As Integer
+        Dim Count111 As Integer
         Dim Count112 As Integer
         Dim Count113 As Integer
         Dim Count114 As Integer
         Dim Count115 As Integer
         Dim Count116 As Integer
         Dim Count117 As Integer
-        Dim Count118 As Double
-        Dim Count119 As Double
+        Dim Count118 As Integer
+        Dim Count119 As Integer
         Dim Count12 As Integer
         Dim Count120 As Integer
         Dim Count121 As Integer
@@ -943,7 +1007,7 @@ Partial Module CategoryModels
         Dim FooterValue As String
         Dim FreqVarLabel As String
         Dim FromtoClrs As Double
-        Dim GrandTotal As Double
+        Dim GrandTotal As Integer
         Dim Graph As Integer
         Dim GraphBox As Integer
         Dim GraphIMR As Integer
@@ -953,8 +1017,8 @@ Partial Module CategoryModels
         Dim Group1Failures As Double
         Dim Group1Label As String
         Dim Group1Name As String
-        Dim Group1Successes As Integer
-        Dim Group1Total As Double
+        Dim Group1Successes As Double
+        Dim Group1Total As Integer
         Dim Group1Value1 As Double
         Dim Group1Value2 As Double
         Dim Group1Value3 As Double
@@ -962,8 +1026,8 @@ Partial Module CategoryModels
         Dim Group2Failures As Double
         Dim Group2Label As String
         Dim Group2Name As String
-        Dim Group2Successes As Integer
-        Dim Group2Total As Double
+        Dim Group2Successes As Double
+        Dim Group2Total As Integer
         Dim Group2Value1 As Double
         Dim Group2Value2 As Double
         Dim Group2Value3 As Double
@@ -1158,11 +1222,11 @@ Partial Module CategoryModels
         Dim RatioTest3 As Double
         Dim RatioUpperBound As Double
         Dim reperr As Integer
-        Dim Report1 As Double
-        Dim Report10 As Double
+        Dim Report1 As Integer
+        Dim Report10 As Integer
         Dim Report100 As Integer
         Dim Report101 As Integer
-        Dim Report102 As Double
+        Dim Report102 As Integer
         Dim Report103 As Integer
         Dim Report104 As Integer
         Dim Report105 As Integer
@@ -1179,8 +1243,8 @@ Partial Module CategoryModels
         Dim Report115 As Integer
         Dim Report116 As Integer
         Dim Report117 As Integer
-        Dim Report118 As Double
-        Dim Report119 As Double
+        Dim Report118 As Integer
+        Dim Report119 As Integer
         Dim Report12 As Integer
         Dim Report120 As Integer
         Dim Report121 As Integer
@@ -1242,7 +1306,7 @@ Partial Module CategoryModels
         Dim Report174 As Integer
         Dim Report18 As Integer
         Dim Report19 As Integer
-        Dim Report2 As Double
+        Dim Report2 As Integer
         Dim Report20 As Integer
         Dim Report21 As Integer
         Dim Report22 As Integer
@@ -1254,7 +1318,7 @@ Partial Module CategoryModels
         Dim Report28 As Integer
         Dim Report29 As Integer
         Dim Report3 As Integer
-        Dim Report30 As Double
+        Dim Report30 As Integer
         Dim Report31 As Integer
         Dim Report32 As Integer
         Dim Report33 As Integer
@@ -1264,18 +1328,18 @@ Partial Module CategoryModels
         Dim Report37 As Integer
         Dim Report38 As Integer
         Dim Report39 As Integer
-        Dim Report4 As Double
+        Dim Report4 As Integer
         Dim Report40 As Integer
-        Dim Report41 As Double
+        Dim Report41 As Integer
         Dim Report42 As Integer
         Dim Report43 As Integer
-        Dim Report44 As Double
-        Dim Report45 As Double
-        Dim Report46 As Double
+        Dim Report44 As Integer
+        Dim Report45 As Integer
+        Dim Report46 As Integer
         Dim Report47 As Integer
         Dim Report48 As Integer
         Dim Report49 As Integer
-        Dim Report5 As Double
+        Dim Report5 As Integer
         Dim Report50 As Integer
         Dim Report51 As Integer
         Dim Report52 As Integer
@@ -1286,7 +1350,7 @@ Partial Module CategoryModels
         Dim Report57 As Integer
         Dim Report58 As Integer
         Dim Report59 As Integer
-        Dim Report6 As Double
+        Dim Report6 As Integer
         Dim Report60 As Integer
         Dim Report61 As Integer
         Dim Report62 As Integer
@@ -1297,7 +1361,7 @@ Partial Module CategoryModels
         Dim Report67 As Integer
         Dim Report68 As Integer
         Dim Report69 As Integer
-        Dim Report7 As Double
+        Dim Report7 As Integer
         Dim Report70 As Integer
         Dim Report71 As Integer
         Dim Report72 As Integer
@@ -1307,19 +1371,19 @@ Partial Module CategoryModels
         Dim Report76 As Integer
         Dim Report77 As Integer
         Dim Report78 As Integer
-        Dim Report79 As Double
+        Dim Report79 As Integer
         Dim Report8 As Integer
         Dim Report80 As Integer
         Dim Report81 As Integer
-        Dim Report82 As Double
-        Dim Report83 As Double
-        Dim Report84 As Double
+        Dim Report82 As Integer
+        Dim Report83 As Integer
+        Dim Report84 As Integer
         Dim Report85 As Integer
         Dim Report86 As Integer
         Dim Report87 As Integer
         Dim Report88 As Integer
         Dim Report89 As Integer
-        Dim Report9 As Double
+        Dim Report9 As Integer
         Dim Report90 As Integer
         Dim Report91 As Integer
         Dim Report92 As Integer
@@ -1345,7 +1409,7 @@ Partial Module CategoryModels
         Dim RowHeading2 As String
         Dim RowLabel1 As String
         Dim RowLabel2 As String
-        Dim RowLabelCount As Double
+        Dim RowLabelCount As Integer
         Dim RowNamesOne As Double
         Dim RowNamesTwo As Double
         Dim RowTitle As String
@@ -1599,7 +1663,7 @@ Partial Module CategoryModels
         Dim ShowItem9 As Integer
         Dim ShowMarginal As Integer
         Dim ShowOddsLimits As Double
-        Dim ShowOddsRatios As Integer
+        Dim ShowOddsRatios As Double
         Dim ShowOtherLimits As Double
         Dim ShowPearson As Integer
         Dim ShowPercent As Integer
@@ -1697,16 +1761,16 @@ Partial Module CategoryModels
         Dim varh1 As Double
         Dim Variable As VariableNameType
         Dim VDiffCI As Double
-        Dim vSampleFreq1 As String
-        Dim vSampleFreq2 As String
+        Dim vSampleFreq1 As Double
+        Dim vSampleFreq2 As Double
         Dim vSampleMean2 As Integer
-        Dim vSampleProp1 As String
-        Dim vSampleProp2 As String
-        Dim vSamplesize As Double
+        Dim vSampleProp1 As Double
+        Dim vSampleProp2 As Double
+        Dim vSamplesize As String
         Dim XValStr As String
-        Dim XValue As Double
+        Dim XValue As Integer
         Dim YValBStr As String
-        Dim YValue As Double
+        Dim YValue As Integer
         Dim Z2 As Double
         Dim Z2C As Double
     End Structure
@@ -1730,10 +1794,10 @@ Partial Module CategoryModels
     End Structure
 
     <Serializable()> Structure Section
-        Dim Adjustment As AdjustmentMethod
+        Dim Adjustment As Double
         Dim AlternativeHypo As Double
         Dim BaseX As String
-        Dim Cat() As MLCatType
+        Dim Cat() As SectionCategoryType
         Dim CBYValueIndicator() As Boolean
         Dim ColIndex() As Double
         Dim Comp() As CompType
@@ -1750,12 +1814,12 @@ Partial Module CategoryModels
         Dim IsVars() As Boolean
         Dim ItemCount As Integer
         Dim Items() As SectionItemType
-        Dim Kind As BlockKind
+        Dim Kind As Integer
         Dim LineSerYValueIndicator() As Boolean
         Dim MCnt As Integer
         Dim MeanList() As ComparisonSet
         Dim MLev() As LevelRowsType
-        Dim Mtype As BlockKind
+        Dim Mtype As Integer
         Dim MultX() As MultXType
         Dim NoIntcpt As Boolean
         Dim NumArrayDataset As Integer
@@ -1787,7 +1851,7 @@ Partial Module CategoryModels
         Dim ShowReport As Integer
         Dim ShowSummary As Integer
         Dim TRep As Integer
-        Dim TRepFact As AdjustmentMethod
+        Dim TRepFact As Double
         Dim Valid As Boolean
         Dim ValueCount As Integer
         Dim Vars() As Double
@@ -1795,6 +1859,38 @@ Partial Module CategoryModels
         Dim WCol() As WorkColumnType
         Dim XDescr() As ComparisonSet
         Dim XValue() As Double
+
+        ''' <summary>Empties the list of term descriptions built by AddContrastType.</summary>
+        Friend Sub OrgMlxVars()
+            NumXCoeff = 0
+            ReDim XDescr(0)
+        End Sub
+
+        ''' <summary>
+        ''' Appends term description NumXCoeff + 1: its name, kind, number of variables, the model
+        ''' variable ids, variable numbers and reference indexes, with no contrasts yet.
+        ''' </summary>
+        Friend Sub AddContrastType(ByVal termName As String, ByVal termKind As CellKind, ByVal numVars As Integer, ByVal varIds() As Integer, ByVal varNumbers() As Integer, ByVal refIndexes() As Integer)
+            NumXCoeff += 1
+            If XDescr Is Nothing Then ReDim XDescr(NumXCoeff) Else ReDim Preserve XDescr(NumXCoeff)
+            With XDescr(NumXCoeff)
+                .Name = termName
+                .TermCase = termKind
+                .LenCI = numVars
+                .NumContrast = 0
+                ReDim .Contrast(0)
+                If varIds IsNot Nothing Then .VarId = CType(varIds.Clone, Integer())
+                If varNumbers IsNot Nothing Then .VarNos = CType(varNumbers.Clone, Integer())
+                If refIndexes IsNot Nothing Then .ControlIndex = CType(refIndexes.Clone, Integer())
+            End With
+        End Sub
+    End Structure
+
+    <Serializable()> Structure SectionCategoryType
+        Dim C() As CategoryLevelType
+        Dim NumC As Integer
+        Dim [Type] As Integer
+        Dim VLab As String
     End Structure
 
     <Serializable()> Structure SectionItemType
@@ -1819,17 +1915,17 @@ Partial Module CategoryModels
         Dim VarId() As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As TermTestInfoType = Me
-            If BaseId IsNot Nothing Then c.BaseId = CType(BaseId.Clone, Integer())
-            If C_Type IsNot Nothing Then c.C_Type = CType(C_Type.Clone, Integer())
-            If NumLevels IsNot Nothing Then c.NumLevels = CType(NumLevels.Clone, Double())
-            If VarId IsNot Nothing Then c.VarId = CType(VarId.Clone, Integer())
-            Return c
+            Dim cloned As TermTestInfoType = Me
+            If BaseId IsNot Nothing Then cloned.BaseId = CType(BaseId.Clone, Integer())
+            If C_Type IsNot Nothing Then cloned.C_Type = CType(C_Type.Clone, Integer())
+            If NumLevels IsNot Nothing Then cloned.NumLevels = CType(NumLevels.Clone, Double())
+            If VarId IsNot Nothing Then cloned.VarId = CType(VarId.Clone, Integer())
+            Return cloned
         End Function
     End Structure
 
     <Serializable()> Structure TestStatisticType
-        Dim Prob As String
+        Dim Prob As Integer
         Dim Prob1 As Integer
         Dim Prob2 As Integer
         Dim Ts As Double
@@ -1843,7 +1939,7 @@ Partial Module CategoryModels
 
     <Serializable()> Structure WorkColumnType
         Dim ComputeVarName As String
-        Dim [CType] As CellKind
+        Dim [CType] As Integer
         Dim Level() As WorkLevelType
         Dim MaxIndex As Integer
         Dim OldNumLevels As Integer

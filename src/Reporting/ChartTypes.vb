@@ -24,8 +24,8 @@ Partial Module ChartTypes
         Dim V As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As HazRatType = Me
-            Return c
+            Dim cloned As HazRatType = Me
+            Return cloned
         End Function
     End Structure
 
@@ -66,7 +66,7 @@ Partial Module ChartTypes
         Dim Count As Double
         Dim Di As Double
         Dim Group As Integer
-        Dim GroupNum As Double
+        Dim GroupNum As Integer
         Dim HI As Double
         Dim HT As ConfidenceLimits.ConLimType
         Dim Ri As Double
@@ -79,10 +79,10 @@ Partial Module ChartTypes
         Dim ZS(,) As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As KMRowType = Me
-            If Z IsNot Nothing Then c.Z = CType(Z.Clone, Double())
-            If ZS IsNot Nothing Then c.ZS = CType(ZS.Clone, Double(,))
-            Return c
+            Dim cloned As KMRowType = Me
+            If Z IsNot Nothing Then cloned.Z = CType(Z.Clone, Double())
+            If ZS IsNot Nothing Then cloned.ZS = CType(ZS.Clone, Double(,))
+            Return cloned
         End Function
     End Structure
 
@@ -107,7 +107,7 @@ Partial Module ChartTypes
         Dim FormError As String
         Dim FreqVar As Integer
         Dim G As Integer
-        Dim GOrder() As Double
+        Dim GOrder() As Integer
         Dim Group() As Integer
         Dim GroupLabels() As String
         Dim GroupLastObs() As Integer
@@ -140,9 +140,9 @@ Partial Module ChartTypes
         Dim MinHazardRateCL As Double
         Dim N As Integer
         Dim NMC As Integer
-        Dim NumGroups As Double
-        Dim NumPercentiles As Double
-        Dim NumRelTimes As Double
+        Dim NumGroups As Integer
+        Dim NumPercentiles As Integer
+        Dim NumRelTimes As Integer
         Dim NumRowsCensor As Integer
         Dim NumRowsFail As Integer
         Dim NumTests As Integer
@@ -173,30 +173,30 @@ Partial Module ChartTypes
         Dim ZS(,,) As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As KMType = Me
-            If Cs IsNot Nothing Then c.Cs = CType(Cs.Clone, Double())
-            If DescPercentiles IsNot Nothing Then c.DescPercentiles = CType(DescPercentiles.Clone, Integer())
-            If GOrder IsNot Nothing Then c.GOrder = CType(GOrder.Clone, Double())
-            If Group IsNot Nothing Then c.Group = CType(Group.Clone, Integer())
-            If GroupLabels IsNot Nothing Then c.GroupLabels = CType(GroupLabels.Clone, String())
-            If GroupLastObs IsNot Nothing Then c.GroupLastObs = CType(GroupLastObs.Clone, Integer())
-            If H IsNot Nothing Then c.H = CType(H.Clone, HazRatType(,))
-            If HazNP IsNot Nothing Then c.HazNP = CType(HazNP.Clone, Double(,))
-            If HazNPCLL IsNot Nothing Then c.HazNPCLL = CType(HazNPCLL.Clone, Double(,))
-            If HazNPCLU IsNot Nothing Then c.HazNPCLU = CType(HazNPCLU.Clone, Double(,))
-            If HazNPV IsNot Nothing Then c.HazNPV = CType(HazNPV.Clone, Double(,))
-            If HR IsNot Nothing Then c.HR = CType(HR.Clone, Double(,))
-            If HRCLL IsNot Nothing Then c.HRCLL = CType(HRCLL.Clone, Double(,))
-            If HRCLU IsNot Nothing Then c.HRCLU = CType(HRCLU.Clone, Double(,))
-            If HRV IsNot Nothing Then c.HRV = CType(HRV.Clone, Double(,))
-            If Percentiles IsNot Nothing Then c.Percentiles = CType(Percentiles.Clone, Double())
-            If RandProb IsNot Nothing Then c.RandProb = CType(RandProb.Clone, Double())
-            If RelTimes IsNot Nothing Then c.RelTimes = CType(RelTimes.Clone, Double())
-            If Vars IsNot Nothing Then c.Vars = CType(Vars.Clone, Factors.FactorType())
-            If Wg IsNot Nothing Then c.Wg = CType(Wg.Clone, KMGroupRangeType())
-            If Z IsNot Nothing Then c.Z = CType(Z.Clone, Double(,))
-            If ZS IsNot Nothing Then c.ZS = CType(ZS.Clone, Double(,,))
-            Return c
+            Dim cloned As KMType = Me
+            If Cs IsNot Nothing Then cloned.Cs = CType(Cs.Clone, Double())
+            If DescPercentiles IsNot Nothing Then cloned.DescPercentiles = CType(DescPercentiles.Clone, Integer())
+            If GOrder IsNot Nothing Then cloned.GOrder = CType(GOrder.Clone, Integer())
+            If Group IsNot Nothing Then cloned.Group = CType(Group.Clone, Integer())
+            If GroupLabels IsNot Nothing Then cloned.GroupLabels = CType(GroupLabels.Clone, String())
+            If GroupLastObs IsNot Nothing Then cloned.GroupLastObs = CType(GroupLastObs.Clone, Integer())
+            If H IsNot Nothing Then cloned.H = CType(H.Clone, HazRatType(,))
+            If HazNP IsNot Nothing Then cloned.HazNP = CType(HazNP.Clone, Double(,))
+            If HazNPCLL IsNot Nothing Then cloned.HazNPCLL = CType(HazNPCLL.Clone, Double(,))
+            If HazNPCLU IsNot Nothing Then cloned.HazNPCLU = CType(HazNPCLU.Clone, Double(,))
+            If HazNPV IsNot Nothing Then cloned.HazNPV = CType(HazNPV.Clone, Double(,))
+            If HR IsNot Nothing Then cloned.HR = CType(HR.Clone, Double(,))
+            If HRCLL IsNot Nothing Then cloned.HRCLL = CType(HRCLL.Clone, Double(,))
+            If HRCLU IsNot Nothing Then cloned.HRCLU = CType(HRCLU.Clone, Double(,))
+            If HRV IsNot Nothing Then cloned.HRV = CType(HRV.Clone, Double(,))
+            If Percentiles IsNot Nothing Then cloned.Percentiles = CType(Percentiles.Clone, Double())
+            If RandProb IsNot Nothing Then cloned.RandProb = CType(RandProb.Clone, Double())
+            If RelTimes IsNot Nothing Then cloned.RelTimes = CType(RelTimes.Clone, Double())
+            If Vars IsNot Nothing Then cloned.Vars = CType(Vars.Clone, Factors.FactorType())
+            If Wg IsNot Nothing Then cloned.Wg = CType(Wg.Clone, KMGroupRangeType())
+            If Z IsNot Nothing Then cloned.Z = CType(Z.Clone, Double(,))
+            If ZS IsNot Nothing Then cloned.ZS = CType(ZS.Clone, Double(,,))
+            Return cloned
         End Function
     End Structure
 
@@ -206,8 +206,8 @@ Partial Module ChartTypes
     End Structure
 
     <Serializable()> Structure LinePlotParmsType
-        Dim NumGroups As Double
-        Dim NumSurvivors As Double
+        Dim NumGroups As Integer
+        Dim NumSurvivors As Integer
         Dim obscount As Integer
         Dim PlotSubtitle As String
         Dim ReportSubTitle As String
@@ -221,8 +221,8 @@ Partial Module ChartTypes
     <Serializable()> Structure QcParmsType
         Dim arbar() As Double
         Dim axbar() As Double
-        Dim bin As LimitsType
-        Dim bincount(,) As Double
+        Dim bin(,) As LimitsType
+        Dim bincount(,) As Integer
         Dim brbar() As Double
         Dim bxbar() As Double
         Dim CalcRows As RowRangeType
@@ -233,7 +233,7 @@ Partial Module ChartTypes
         Dim cl3upper() As Double
         Dim cl4lower() As Double
         Dim cl4upper() As Double
-        Dim Count() As Double
+        Dim Count() As Integer
         Dim CP() As Double
         Dim cpk() As Double
         Dim cpk1() As Double
@@ -251,7 +251,7 @@ Partial Module ChartTypes
         Dim EwmaFactor As Double
         Dim EwmaFirstFlag As Integer
         Dim f1mc As Double
-        Dim First As Double
+        Dim First As Integer
         Dim FixedMeanInt As Integer
         Dim FixedSigma As Double
         Dim fixedxbar As Double
@@ -260,22 +260,22 @@ Partial Module ChartTypes
         Dim LabelVar As Integer
         Dim LabelVarDataType As Integer
         Dim LabelVarFormat As String
-        Dim Last As Double
+        Dim Last As Integer
         Dim LowerSpec As Double
         Dim LowerSpecFlag As Integer
         Dim MAmax As Double
         Dim MAmin As Double
         Dim MaWidth As Integer
-        Dim MaxCount As Double
+        Dim MaxCount As Integer
         Dim Mean() As Double
-        Dim mincount() As Double
+        Dim mincount() As Integer
         Dim Newma As Integer
         Dim NewmaR As Integer
         Dim Nma As Integer
         Dim normalcount As Integer
         Dim NumRows As Integer
-        Dim NumVars As Double
-        Dim obscount As Double
+        Dim NumVars As Integer
+        Dim obscount As Integer
         Dim PlotSubtitle As String
         Dim PrcntLs() As Double
         Dim PrcntUs() As Double
@@ -289,7 +289,7 @@ Partial Module ChartTypes
         Dim REWMAmax As Double
         Dim REWMAmin As Double
         Dim RowStart As Integer
-        Dim RowStop As Integer
+        Dim RowStop As Double
         Dim rowvarskip As Integer
         Dim rsigma() As Double
         Dim sbarLow() As Double
@@ -333,12 +333,12 @@ Partial Module ChartTypes
     End Structure
 
     <Serializable()> Structure QCXbarParmsType
-        Dim arbar() As Double
+        Dim arbar() As Integer
         Dim axbar() As Double
         Dim bin(,) As LimitsType
         Dim bincount(,) As Double
-        Dim brbar() As Double
-        Dim bxbar() As Double
+        Dim brbar() As Integer
+        Dim bxbar() As Integer
         Dim CalcRows As RowRangeType
         Dim capcount() As Double
         Dim ChartRows As RowRangeType
@@ -347,7 +347,7 @@ Partial Module ChartTypes
         Dim cl3upper() As Double
         Dim cl4lower() As Double
         Dim cl4upper() As Double
-        Dim Count() As Double
+        Dim Count() As Integer
         Dim CP() As Double
         Dim cpk() As Double
         Dim cpk1() As Double
@@ -358,15 +358,15 @@ Partial Module ChartTypes
         Dim cpUpper() As Double
         Dim CusumH As Double
         Dim CuSumK As Double
-        Dim CuSumRestart As Double
-        Dim CuSumStart As Double
+        Dim CuSumRestart As Integer
+        Dim CuSumStart As Integer
         Dim d3mc As Double
         Dim dsum() As Double
         Dim Ewma As Double
         Dim EwmaFactor As Double
         Dim EwmaFirstFlag As Integer
         Dim f1mc As Double
-        Dim First As Double
+        Dim First As Integer
         Dim FixedMeanInt As Integer
         Dim FixedSigma As Double
         Dim fixedxbar As Double
@@ -384,24 +384,24 @@ Partial Module ChartTypes
         Dim LabelVar As Integer
         Dim LabelVarDataType As Integer
         Dim LabelVarFormat As String
-        Dim Last As Double
+        Dim Last As Integer
         Dim LowerSpec As Double
         Dim LowerSpecFlag As Integer
         Dim MAmax As Double
         Dim MAmin As Double
-        Dim MaWidth As Double
-        Dim MaxCount As Double
+        Dim MaWidth As Integer
+        Dim MaxCount As Integer
         Dim Mean() As Double
-        Dim mincount() As Double
+        Dim mincount() As Integer
         Dim Newma As Integer
         Dim NewmaR As Integer
         Dim Nma As Integer
-        Dim normalcount As Double
+        Dim normalcount As Integer
         Dim nSum() As Double
         Dim NumExceptions As Integer
         Dim NumRows As Integer
-        Dim NumVars As Double
-        Dim obscount As Double
+        Dim NumVars As Integer
+        Dim obscount As Integer
         Dim pBarLow() As Double
         Dim pBarUp() As Double
         Dim PlotSubtitle As String
@@ -435,8 +435,8 @@ Partial Module ChartTypes
         Dim REWMAmax As Double
         Dim REWMAmin As Double
         Dim RowStart As Integer
-        Dim RowStop As Integer
-        Dim rowvarskip As Double
+        Dim RowStop As Double
+        Dim rowvarskip As Integer
         Dim rsigma() As Double
         Dim RSpecType As Integer
         Dim RValues As String
@@ -468,7 +468,7 @@ Partial Module ChartTypes
         Dim StageVar As Integer
         Dim StageVarDataType As Integer
         Dim StageVarFormat As String
-        Dim SubgroupSize As Double
+        Dim SubgroupSize As Integer
         Dim SubgroupType As Integer
         Dim SubgroupVar As Integer
         Dim SubgroupVarDataType As Integer
@@ -490,23 +490,23 @@ Partial Module ChartTypes
     End Structure
 
     <Serializable()> Structure RowRangeType
-        Dim First As Double
-        Dim FirstRow As Double
-        Dim Last As Double
-        Dim LastRow As Double
+        Dim First As Integer
+        Dim FirstRow As Integer
+        Dim Last As Integer
+        Dim LastRow As Integer
         Dim Method As Integer
-        Dim N As Double
+        Dim N As Integer
         Dim NumSegments As Integer
-        Dim rFirst() As Double
-        Dim rFirstHold() As Double
-        Dim RLast() As Double
-        Dim RLastHold() As Double
+        Dim rFirst() As Integer
+        Dim rFirstHold() As Integer
+        Dim RLast() As Integer
+        Dim RLastHold() As Integer
         Dim RowKeepMethod As Integer
         Dim rowList As String
     End Structure
 
     <Serializable()> Structure Xbartype
-        Dim Count As Double
+        Dim Count As Integer
         Dim Cusum As LimitsType
         Dim ErLimits As LimitsType
         Dim EwmaRbar As Double
@@ -518,7 +518,7 @@ Partial Module ChartTypes
         Dim NumRawData As Integer
         Dim Range As Double
         Dim RawData() As Double
-        Dim Row As Double
+        Dim Row As Integer
         Dim Rprilimits As LimitsType
         Dim Rruns As Integer
         Dim RSecLimits As LimitsType
@@ -526,7 +526,7 @@ Partial Module ChartTypes
         Dim SD As Double
         Dim Segment As Integer
         Dim SSTotal As Double
-        Dim SsTotalCount As Double
+        Dim SsTotalCount As Integer
         Dim xbar As Double
         Dim XPriLimits As LimitsType
         Dim Xruns As Integer

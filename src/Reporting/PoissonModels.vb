@@ -5,7 +5,7 @@ Partial Public NotInheritable Class PoissonModels
         Dim Alpha As Double
         Dim AxisScale As Integer
         Dim Bandwidth As Double
-        Dim BandwidthInput As Double
+        Dim BandwidthInput As Integer
         Dim BandwidthType As Integer
         Dim CalcRows As Double
         Dim CauseCount As Integer
@@ -79,7 +79,7 @@ Partial Public NotInheritable Class PoissonModels
         Dim MinTime As Double
         Dim MixFactor As Double
         Dim MutationFactor As Double
-        Dim Ngroups As Double
+        Dim Ngroups As Integer
         Dim NoteText1 As String
         Dim NoteText2 As String
         Dim NoteText3 As String
@@ -88,13 +88,13 @@ Partial Public NotInheritable Class PoissonModels
         Dim NumberFormat As String
         Dim NumCensorLevels As Integer
         Dim NumEventNames As Integer
-        Dim NumGroups As Double
+        Dim NumGroups As Integer
         Dim NumObs As Integer
         Dim NumPercentiles As Integer
         Dim NumProbabilities As Integer
         Dim NumReliabilityTimes As Integer
         Dim NumRelTimes As Integer
-        Dim NumRows As Double
+        Dim NumRows As Integer
         Dim NumTimes As Integer
         Dim NumValues As Integer
         Dim NumVariables As Integer
@@ -183,35 +183,35 @@ Partial Public NotInheritable Class PoissonModels
         Dim ZValue As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As AnalysisData = Me
-            If CensorValues IsNot Nothing Then c.CensorValues = CType(CensorValues.Clone, String())
-            If EventNames IsNot Nothing Then c.EventNames = CType(EventNames.Clone, String())
+            Dim cloned As AnalysisData = Me
+            If CensorValues IsNot Nothing Then cloned.CensorValues = CType(CensorValues.Clone, String())
+            If EventNames IsNot Nothing Then cloned.EventNames = CType(EventNames.Clone, String())
             If Group IsNot Nothing Then
-                c.Group = CType(Group.Clone, WeibullGroupType())
-                For i As Integer = 0 To Group.Length - 1
-                    c.Group(i) = CType(Group(i).Clone, WeibullGroupType)
+                cloned.Group = CType(Group.Clone, WeibullGroupType())
+                For index As Integer = 0 To Group.Length - 1
+                    cloned.Group(index) = CType(Group(index).Clone, WeibullGroupType)
                 Next
             End If
             If Groups IsNot Nothing Then
-                c.Groups = CType(Groups.Clone, WeibullGroupType())
-                For i As Integer = 0 To Groups.Length - 1
-                    c.Groups(i) = CType(Groups(i).Clone, WeibullGroupType)
+                cloned.Groups = CType(Groups.Clone, WeibullGroupType())
+                For index As Integer = 0 To Groups.Length - 1
+                    cloned.Groups(index) = CType(Groups(index).Clone, WeibullGroupType)
                 Next
             End If
-            If InputValues IsNot Nothing Then c.InputValues = CType(InputValues.Clone, Double())
-            If P1DX IsNot Nothing Then c.P1DX = CType(P1DX.Clone, Double())
-            If PercentileProbabilities IsNot Nothing Then c.PercentileProbabilities = CType(PercentileProbabilities.Clone, Double())
-            If PercentileProbs IsNot Nothing Then c.PercentileProbs = CType(PercentileProbs.Clone, Double())
-            If Percentiles IsNot Nothing Then c.Percentiles = CType(Percentiles.Clone, Double())
-            If PercentileValues IsNot Nothing Then c.PercentileValues = CType(PercentileValues.Clone, Integer())
-            If Probabilities IsNot Nothing Then c.Probabilities = CType(Probabilities.Clone, Double())
-            If ReliabilityTimes IsNot Nothing Then c.ReliabilityTimes = CType(ReliabilityTimes.Clone, Double())
-            If RelTimes IsNot Nothing Then c.RelTimes = CType(RelTimes.Clone, Double())
-            If TimeFractions IsNot Nothing Then c.TimeFractions = CType(TimeFractions.Clone, Double())
-            If Times IsNot Nothing Then c.Times = CType(Times.Clone, Double())
-            If WeibullGroup IsNot Nothing Then c.WeibullGroup = CType(WeibullGroup.Clone, Double())
-            If WeibullGroups IsNot Nothing Then c.WeibullGroups = CType(WeibullGroups.Clone, Double())
-            Return c
+            If InputValues IsNot Nothing Then cloned.InputValues = CType(InputValues.Clone, Double())
+            If P1DX IsNot Nothing Then cloned.P1DX = CType(P1DX.Clone, Double())
+            If PercentileProbabilities IsNot Nothing Then cloned.PercentileProbabilities = CType(PercentileProbabilities.Clone, Double())
+            If PercentileProbs IsNot Nothing Then cloned.PercentileProbs = CType(PercentileProbs.Clone, Double())
+            If Percentiles IsNot Nothing Then cloned.Percentiles = CType(Percentiles.Clone, Double())
+            If PercentileValues IsNot Nothing Then cloned.PercentileValues = CType(PercentileValues.Clone, Integer())
+            If Probabilities IsNot Nothing Then cloned.Probabilities = CType(Probabilities.Clone, Double())
+            If ReliabilityTimes IsNot Nothing Then cloned.ReliabilityTimes = CType(ReliabilityTimes.Clone, Double())
+            If RelTimes IsNot Nothing Then cloned.RelTimes = CType(RelTimes.Clone, Double())
+            If TimeFractions IsNot Nothing Then cloned.TimeFractions = CType(TimeFractions.Clone, Double())
+            If Times IsNot Nothing Then cloned.Times = CType(Times.Clone, Double())
+            If WeibullGroup IsNot Nothing Then cloned.WeibullGroup = CType(WeibullGroup.Clone, Double())
+            If WeibullGroups IsNot Nothing Then cloned.WeibullGroups = CType(WeibullGroups.Clone, Double())
+            Return cloned
         End Function
     End Structure
 
@@ -268,7 +268,7 @@ Partial Public NotInheritable Class PoissonModels
         Dim N As Integer
         Dim NumIntCensorRows As Double
         Dim NumLeftCensorRows As Double
-        Dim NumPercentiles As Double
+        Dim NumPercentiles As Integer
         Dim NumRelTimes As Integer
         Dim NumRowsCensor As Double
         Dim NumRowsFail As Double
@@ -300,14 +300,14 @@ Partial Public NotInheritable Class PoissonModels
         Dim XXInv(,) As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As CensorRegType = Me
-            If Ave IsNot Nothing Then c.Ave = CType(Ave.Clone, Double())
-            If B IsNot Nothing Then c.B = CType(B.Clone, Double())
-            If Percentiles IsNot Nothing Then c.Percentiles = CType(Percentiles.Clone, Double())
-            If RelTimes IsNot Nothing Then c.RelTimes = CType(RelTimes.Clone, Double())
-            If Vc IsNot Nothing Then c.Vc = CType(Vc.Clone, Double(,))
-            If XXInv IsNot Nothing Then c.XXInv = CType(XXInv.Clone, Double(,))
-            Return c
+            Dim cloned As CensorRegType = Me
+            If Ave IsNot Nothing Then cloned.Ave = CType(Ave.Clone, Double())
+            If B IsNot Nothing Then cloned.B = CType(B.Clone, Double())
+            If Percentiles IsNot Nothing Then cloned.Percentiles = CType(Percentiles.Clone, Double())
+            If RelTimes IsNot Nothing Then cloned.RelTimes = CType(RelTimes.Clone, Double())
+            If Vc IsNot Nothing Then cloned.Vc = CType(Vc.Clone, Double(,))
+            If XXInv IsNot Nothing Then cloned.XXInv = CType(XXInv.Clone, Double(,))
+            Return cloned
         End Function
     End Structure
 
@@ -326,24 +326,24 @@ Partial Public NotInheritable Class PoissonModels
         Dim KMSurvival As Double
         Dim LowerLimit() As Double
         Dim PriorSurvival As Double
-        Dim Row As Integer
+        Dim Row As Double
         Dim Survival() As Double
         Dim Time As Double
         Dim Total As Double
         Dim UpperLimit() As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As GroupData = Me
-            If CauseDeaths IsNot Nothing Then c.CauseDeaths = CType(CauseDeaths.Clone, Double())
-            If CensorCounts IsNot Nothing Then c.CensorCounts = CType(CensorCounts.Clone, Double())
-            If CumulativeIncidence IsNot Nothing Then c.CumulativeIncidence = CType(CumulativeIncidence.Clone, Double())
-            If IncidenceLower IsNot Nothing Then c.IncidenceLower = CType(IncidenceLower.Clone, Double())
-            If IncidenceSE IsNot Nothing Then c.IncidenceSE = CType(IncidenceSE.Clone, Double())
-            If IncidenceUpper IsNot Nothing Then c.IncidenceUpper = CType(IncidenceUpper.Clone, Double())
-            If LowerLimit IsNot Nothing Then c.LowerLimit = CType(LowerLimit.Clone, Double())
-            If Survival IsNot Nothing Then c.Survival = CType(Survival.Clone, Double())
-            If UpperLimit IsNot Nothing Then c.UpperLimit = CType(UpperLimit.Clone, Double())
-            Return c
+            Dim cloned As GroupData = Me
+            If CauseDeaths IsNot Nothing Then cloned.CauseDeaths = CType(CauseDeaths.Clone, Double())
+            If CensorCounts IsNot Nothing Then cloned.CensorCounts = CType(CensorCounts.Clone, Double())
+            If CumulativeIncidence IsNot Nothing Then cloned.CumulativeIncidence = CType(CumulativeIncidence.Clone, Double())
+            If IncidenceLower IsNot Nothing Then cloned.IncidenceLower = CType(IncidenceLower.Clone, Double())
+            If IncidenceSE IsNot Nothing Then cloned.IncidenceSE = CType(IncidenceSE.Clone, Double())
+            If IncidenceUpper IsNot Nothing Then cloned.IncidenceUpper = CType(IncidenceUpper.Clone, Double())
+            If LowerLimit IsNot Nothing Then cloned.LowerLimit = CType(LowerLimit.Clone, Double())
+            If Survival IsNot Nothing Then cloned.Survival = CType(Survival.Clone, Double())
+            If UpperLimit IsNot Nothing Then cloned.UpperLimit = CType(UpperLimit.Clone, Double())
+            Return cloned
         End Function
     End Structure
 
@@ -373,7 +373,7 @@ Partial Public NotInheritable Class PoissonModels
         Dim FourthTest As TestResultType
         Dim GroupValue As Double
         Dim Kappa As Double
-        Dim KappaCorrected As Double
+        Dim KappaCorrected As Integer
         Dim KappaLimits As ConfidenceLimits.ConLimType
         Dim KuiperProb As Double
         Dim KuiperV As Double
@@ -456,7 +456,7 @@ Partial Public NotInheritable Class PoissonModels
     End Structure
 
     <Serializable()> Public Structure MLObsType : Implements ICloneable
-        Dim CI() As Double
+        Dim CI() As Integer
         Dim DFBeta(,) As Double
         Dim DFC() As Double
         Dim DFCBar() As Double
@@ -467,16 +467,16 @@ Partial Public NotInheritable Class PoissonModels
         Dim Mj As Double
         Dim Nrows As Integer
         Dim Pred() As ConfidenceLimits.ConLimType
-        Dim PredGroup As Double
+        Dim PredGroup As Integer
         Dim Resid() As Double
         Dim ResidD As Double
         Dim ResidP As Double
         Dim Row As Integer
-        Dim Rows() As Integer
+        Dim Rows() As Double
         Dim Score() As ConfidenceLimits.ConLimType
         Dim Used As Integer
         Dim Validate As Integer
-        Dim Vld() As Integer
+        Dim Vld() As Double
         Dim Weight As Double
         Dim Weights() As Double
         Dim X() As Double
@@ -484,23 +484,23 @@ Partial Public NotInheritable Class PoissonModels
         Dim YMissing As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As MLObsType = Me
-            If CI IsNot Nothing Then c.CI = CType(CI.Clone, Double())
-            If DFBeta IsNot Nothing Then c.DFBeta = CType(DFBeta.Clone, Double(,))
-            If DFC IsNot Nothing Then c.DFC = CType(DFC.Clone, Double())
-            If DFCBar IsNot Nothing Then c.DFCBar = CType(DFCBar.Clone, Double())
-            If DFChi2 IsNot Nothing Then c.DFChi2 = CType(DFChi2.Clone, Double())
-            If DFDev IsNot Nothing Then c.DFDev = CType(DFDev.Clone, Double())
-            If Hat IsNot Nothing Then c.Hat = CType(Hat.Clone, Double())
-            If Pred IsNot Nothing Then c.Pred = CType(Pred.Clone, ConfidenceLimits.ConLimType())
-            If Resid IsNot Nothing Then c.Resid = CType(Resid.Clone, Double())
-            If Rows IsNot Nothing Then c.Rows = CType(Rows.Clone, Integer())
-            If Score IsNot Nothing Then c.Score = CType(Score.Clone, ConfidenceLimits.ConLimType())
-            If Vld IsNot Nothing Then c.Vld = CType(Vld.Clone, Integer())
-            If Weights IsNot Nothing Then c.Weights = CType(Weights.Clone, Double())
-            If X IsNot Nothing Then c.X = CType(X.Clone, Double())
-            If Xd IsNot Nothing Then c.Xd = CType(Xd.Clone, Double())
-            Return c
+            Dim cloned As MLObsType = Me
+            If CI IsNot Nothing Then cloned.CI = CType(CI.Clone, Integer())
+            If DFBeta IsNot Nothing Then cloned.DFBeta = CType(DFBeta.Clone, Double(,))
+            If DFC IsNot Nothing Then cloned.DFC = CType(DFC.Clone, Double())
+            If DFCBar IsNot Nothing Then cloned.DFCBar = CType(DFCBar.Clone, Double())
+            If DFChi2 IsNot Nothing Then cloned.DFChi2 = CType(DFChi2.Clone, Double())
+            If DFDev IsNot Nothing Then cloned.DFDev = CType(DFDev.Clone, Double())
+            If Hat IsNot Nothing Then cloned.Hat = CType(Hat.Clone, Double())
+            If Pred IsNot Nothing Then cloned.Pred = CType(Pred.Clone, ConfidenceLimits.ConLimType())
+            If Resid IsNot Nothing Then cloned.Resid = CType(Resid.Clone, Double())
+            If Rows IsNot Nothing Then cloned.Rows = CType(Rows.Clone, Double())
+            If Score IsNot Nothing Then cloned.Score = CType(Score.Clone, ConfidenceLimits.ConLimType())
+            If Vld IsNot Nothing Then cloned.Vld = CType(Vld.Clone, Double())
+            If Weights IsNot Nothing Then cloned.Weights = CType(Weights.Clone, Double())
+            If X IsNot Nothing Then cloned.X = CType(X.Clone, Double())
+            If Xd IsNot Nothing Then cloned.Xd = CType(Xd.Clone, Double())
+            Return cloned
         End Function
     End Structure
 
@@ -604,9 +604,9 @@ Partial Public NotInheritable Class PoissonModels
         Dim Cos As Double
         Dim Cos0 As Double
         Dim CosOff As Double
-        Dim Count As Double
+        Dim Count As Integer
         Dim Degree As Double
-        Dim Group As Double
+        Dim Group As Integer
         Dim Radian As Double
         Dim Sin As Double
         Dim Sin0 As Double
@@ -614,8 +614,8 @@ Partial Public NotInheritable Class PoissonModels
         Dim Value As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As RoseDataType = Me
-            Return c
+            Dim cloned As RoseDataType = Me
+            Return cloned
         End Function
     End Structure
 
@@ -640,14 +640,14 @@ Partial Public NotInheritable Class PoissonModels
         Dim KappaTest() As Double
         Dim MaxCount As Double
         Dim MaxPCount As Double
-        Dim MaxPGCount As Double
-        Dim N As Double
+        Dim MaxPGCount As Integer
+        Dim N As Integer
         Dim NRowsAll As Integer
-        Dim NumGroups As Double
+        Dim NumGroups As Integer
         Dim NumPairs As Integer
-        Dim NumPetals As Double
+        Dim NumPetals As Integer
         Dim NumPositions As Integer
-        Dim NumRows As Double
+        Dim NumRows As Integer
         Dim NumYs As Integer
         Dim Offset As Double
         Dim PetalSpace As Double
@@ -662,14 +662,14 @@ Partial Public NotInheritable Class PoissonModels
         Dim USValue() As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As RoseType = Me
-            If FTest IsNot Nothing Then c.FTest = CType(FTest.Clone, Double())
-            If FTestProb IsNot Nothing Then c.FTestProb = CType(FTestProb.Clone, Double())
-            If KappaProb IsNot Nothing Then c.KappaProb = CType(KappaProb.Clone, Double())
-            If KappaTest IsNot Nothing Then c.KappaTest = CType(KappaTest.Clone, Double())
-            If USProb IsNot Nothing Then c.USProb = CType(USProb.Clone, Double())
-            If USValue IsNot Nothing Then c.USValue = CType(USValue.Clone, Double())
-            Return c
+            Dim cloned As RoseType = Me
+            If FTest IsNot Nothing Then cloned.FTest = CType(FTest.Clone, Double())
+            If FTestProb IsNot Nothing Then cloned.FTestProb = CType(FTestProb.Clone, Double())
+            If KappaProb IsNot Nothing Then cloned.KappaProb = CType(KappaProb.Clone, Double())
+            If KappaTest IsNot Nothing Then cloned.KappaTest = CType(KappaTest.Clone, Double())
+            If USProb IsNot Nothing Then cloned.USProb = CType(USProb.Clone, Double())
+            If USValue IsNot Nothing Then cloned.USValue = CType(USValue.Clone, Double())
+            Return cloned
         End Function
     End Structure
 
@@ -704,7 +704,7 @@ Partial Public NotInheritable Class PoissonModels
         Dim Fitted As Double
         Dim Hat As Integer
         Dim HatDiag As Integer
-        Dim HatDiagonal As Double
+        Dim HatDiagonal As Integer
         Dim IMCorr As Double
         Dim Leverage As Double
         Dim Mean As Double
@@ -737,7 +737,7 @@ Partial Public NotInheritable Class PoissonModels
         Dim StdResidual As Double
         Dim StudentizedResid As Integer
         Dim StudentizedResidual As Double
-        Dim StudentResid As Double
+        Dim StudentResid As Integer
         Dim StudentResidual As Double
         Dim StudRes As Double
         Dim TestStatistic As Double
@@ -745,7 +745,7 @@ Partial Public NotInheritable Class PoissonModels
         Dim Var As Integer
         Dim Variance As Double
         Dim VarStab As Double
-        Dim WeightedResid As Double
+        Dim WeightedResid As Integer
         Dim Y As Double
         Dim Yhat As Double
         Dim ZPred As Double
@@ -764,7 +764,7 @@ Partial Public NotInheritable Class PoissonModels
         Dim LogLikelihood As Double
         Dim MeanCensorTime As Double
         Dim MeanFailedTime As Double
-        Dim N As Double
+        Dim N As Integer
         Dim NumFailCensorRows As Double
         Dim NumIntCensorRows As Double
         Dim NumLeftCensorRows As Double
@@ -806,14 +806,14 @@ Partial Public NotInheritable Class PoissonModels
         Dim wPP As WeibullParmsType
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As WeibullGroupType = Me
-            If NumRows IsNot Nothing Then c.NumRows = CType(NumRows.Clone, Integer())
-            If SumCount IsNot Nothing Then c.SumCount = CType(SumCount.Clone, Double())
-            If TMn IsNot Nothing Then c.TMn = CType(TMn.Clone, Double())
-            If TMx IsNot Nothing Then c.TMx = CType(TMx.Clone, Double())
-            c.wMLE = CType(wMLE.Clone, WeibullParmsType)
-            c.wPP = CType(wPP.Clone, WeibullParmsType)
-            Return c
+            Dim cloned As WeibullGroupType = Me
+            If NumRows IsNot Nothing Then cloned.NumRows = CType(NumRows.Clone, Integer())
+            If SumCount IsNot Nothing Then cloned.SumCount = CType(SumCount.Clone, Double())
+            If TMn IsNot Nothing Then cloned.TMn = CType(TMn.Clone, Double())
+            If TMx IsNot Nothing Then cloned.TMx = CType(TMx.Clone, Double())
+            cloned.wMLE = CType(wMLE.Clone, WeibullParmsType)
+            cloned.wPP = CType(wPP.Clone, WeibullParmsType)
+            Return cloned
         End Function
     End Structure
 
@@ -822,9 +822,9 @@ Partial Public NotInheritable Class PoissonModels
         Dim Likelihood As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As WeibullLikelihoodType = Me
-            If B IsNot Nothing Then c.B = CType(B.Clone, Double())
-            Return c
+            Dim cloned As WeibullLikelihoodType = Me
+            If B IsNot Nothing Then cloned.B = CType(B.Clone, Double())
+            Return cloned
         End Function
     End Structure
 
@@ -856,16 +856,16 @@ Partial Public NotInheritable Class PoissonModels
         Dim Vc1(,) As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As WeibullParmsType = Me
-            If B IsNot Nothing Then c.B = CType(B.Clone, Double(,))
-            If F2Int IsNot Nothing Then c.F2Int = CType(F2Int.Clone, Double(,))
-            If F3Int IsNot Nothing Then c.F3Int = CType(F3Int.Clone, Double(,))
-            c.MxLike = CType(MxLike.Clone, WeibullLikelihoodType)
-            If Percentile IsNot Nothing Then c.Percentile = CType(Percentile.Clone, ConfidenceLimits.ConLimType())
-            If Reliability IsNot Nothing Then c.Reliability = CType(Reliability.Clone, ConfidenceLimits.ConLimType())
-            If Vc IsNot Nothing Then c.Vc = CType(Vc.Clone, Double(,))
-            If Vc1 IsNot Nothing Then c.Vc1 = CType(Vc1.Clone, Double(,))
-            Return c
+            Dim cloned As WeibullParmsType = Me
+            If B IsNot Nothing Then cloned.B = CType(B.Clone, Double(,))
+            If F2Int IsNot Nothing Then cloned.F2Int = CType(F2Int.Clone, Double(,))
+            If F3Int IsNot Nothing Then cloned.F3Int = CType(F3Int.Clone, Double(,))
+            cloned.MxLike = CType(MxLike.Clone, WeibullLikelihoodType)
+            If Percentile IsNot Nothing Then cloned.Percentile = CType(Percentile.Clone, ConfidenceLimits.ConLimType())
+            If Reliability IsNot Nothing Then cloned.Reliability = CType(Reliability.Clone, ConfidenceLimits.ConLimType())
+            If Vc IsNot Nothing Then cloned.Vc = CType(Vc.Clone, Double(,))
+            If Vc1 IsNot Nothing Then cloned.Vc1 = CType(Vc1.Clone, Double(,))
+            Return cloned
         End Function
     End Structure
 
@@ -886,10 +886,10 @@ Partial Public NotInheritable Class PoissonModels
         Dim Y As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As WeibullRowType = Me
-            If Hazard IsNot Nothing Then c.Hazard = CType(Hazard.Clone, ConfidenceLimits.ConLimType())
-            If SurvivalCL IsNot Nothing Then c.SurvivalCL = CType(SurvivalCL.Clone, ConfidenceLimits.ConLimType())
-            Return c
+            Dim cloned As WeibullRowType = Me
+            If Hazard IsNot Nothing Then cloned.Hazard = CType(Hazard.Clone, ConfidenceLimits.ConLimType())
+            If SurvivalCL IsNot Nothing Then cloned.SurvivalCL = CType(SurvivalCL.Clone, ConfidenceLimits.ConLimType())
+            Return cloned
         End Function
     End Structure
 

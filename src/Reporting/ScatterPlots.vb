@@ -10,9 +10,9 @@ Partial Module ScatterPlots
         Dim Y2 As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As ActiveLineStructure = Me
-            c.Line = CType(Line.Clone, LineGroupsStructure)
-            Return c
+            Dim cloned As ActiveLineStructure = Me
+            cloned.Line = CType(Line.Clone, LineGroupsStructure)
+            Return cloned
         End Function
 
         Friend Function Serialize() As String
@@ -23,6 +23,19 @@ Partial Module ScatterPlots
                 Y1.ToString & d & _
                 Y2.ToString
         End Function
+
+        ''' <summary>
+        ''' An inactive line from (x1, y1) to (x2, y2), drawn as one line of the given pattern, arrows,
+        ''' width and color. The four labels are not kept.
+        ''' </summary>
+        Friend Sub Defaults(ByVal isActive As Integer, ByVal x1Value As Double, ByVal y1Value As Double, ByVal x2Value As Double, ByVal y2Value As Double, ByVal pattern As Integer, ByVal lineWidth As Integer, ByVal lineColor As System.Drawing.Color, ByVal label1 As String, ByVal label2 As String, ByVal label3 As String, ByVal label4 As String)
+            Active = isActive
+            X1 = x1Value
+            Y1 = y1Value
+            X2 = x2Value
+            Y2 = y2Value
+            Line.Defaults(FENBEFEN.Enums._ObjectNumType.One, FENBEFEN.Enums._ObjectFormatSource.SingleBase, 1, pattern, 0, 0, lineWidth, lineColor)
+        End Sub
     End Structure
 
     <Serializable()> Structure AxisParmsType : Implements ICloneable
@@ -49,16 +62,16 @@ Partial Module ScatterPlots
         Dim Width As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As AxisParmsType = Me
-            c.GridMajor = CType(GridMajor.Clone, GridParmsType)
-            c.GridMinor = CType(GridMinor.Clone, GridParmsType)
-            c.Label = CType(Label.Clone, TextLineStructure)
-            c.Line = CType(Line.Clone, LineGroupsStructure)
-            c.LineAddEnds = CType(LineAddEnds.Clone, LineAddEndsType)
-            c.Ref = CType(Ref.Clone, RefStructure)
-            c.TickMajor = CType(TickMajor.Clone, GridParmsType)
-            c.TickMinor = CType(TickMinor.Clone, GridParmsType)
-            Return c
+            Dim cloned As AxisParmsType = Me
+            cloned.GridMajor = CType(GridMajor.Clone, GridParmsType)
+            cloned.GridMinor = CType(GridMinor.Clone, GridParmsType)
+            cloned.Label = CType(Label.Clone, TextLineStructure)
+            cloned.Line = CType(Line.Clone, LineGroupsStructure)
+            cloned.LineAddEnds = CType(LineAddEnds.Clone, LineAddEndsType)
+            cloned.Ref = CType(Ref.Clone, RefStructure)
+            cloned.TickMajor = CType(TickMajor.Clone, GridParmsType)
+            cloned.TickMinor = CType(TickMinor.Clone, GridParmsType)
+            Return cloned
         End Function
 
         Friend Function Serialize() As String
@@ -96,14 +109,14 @@ Partial Module ScatterPlots
         Dim NumGrp2s As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As BoxDataType = Me
-            If GroupName IsNot Nothing Then c.GroupName = CType(GroupName.Clone, String())
-            If Grp1Name IsNot Nothing Then c.Grp1Name = CType(Grp1Name.Clone, String())
-            If Grp2Name IsNot Nothing Then c.Grp2Name = CType(Grp2Name.Clone, String())
-            If iGroup IsNot Nothing Then c.iGroup = CType(iGroup.Clone, Integer(,))
-            If iGrp1 IsNot Nothing Then c.iGrp1 = CType(iGrp1.Clone, Integer())
-            If iGrp2 IsNot Nothing Then c.iGrp2 = CType(iGrp2.Clone, Integer())
-            Return c
+            Dim cloned As BoxDataType = Me
+            If GroupName IsNot Nothing Then cloned.GroupName = CType(GroupName.Clone, String())
+            If Grp1Name IsNot Nothing Then cloned.Grp1Name = CType(Grp1Name.Clone, String())
+            If Grp2Name IsNot Nothing Then cloned.Grp2Name = CType(Grp2Name.Clone, String())
+            If iGroup IsNot Nothing Then cloned.iGroup = CType(iGroup.Clone, Integer(,))
+            If iGrp1 IsNot Nothing Then cloned.iGrp1 = CType(iGrp1.Clone, Integer())
+            If iGrp2 IsNot Nothing Then cloned.iGrp2 = CType(iGrp2.Clone, Integer())
+            Return cloned
         End Function
     End Structure
 
@@ -112,9 +125,9 @@ Partial Module ScatterPlots
     End Structure
 
     <Serializable()> Structure DataLimitsType : Implements ICloneable
-        Dim Custom As Boolean
-        Dim NumGroups As Double
-        Dim NumPointsPerGroup As Double
+        Dim Custom As Integer
+        Dim NumGroups As Integer
+        Dim NumPointsPerGroup As Integer
         Dim NumSubGroups As Integer
         Dim Version As Integer
         Dim XIntsOnly As Integer
@@ -125,8 +138,8 @@ Partial Module ScatterPlots
         Dim YMin As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As DataLimitsType = Me
-            Return c
+            Dim cloned As DataLimitsType = Me
+            Return cloned
         End Function
 
         Friend Function Serialize() As String
@@ -146,10 +159,10 @@ Partial Module ScatterPlots
     End Structure
 
     <Serializable()> Structure DensityTraceType
-        Dim DensityPercent As Double
+        Dim DensityPercent As Integer
         Dim DSum As Double
         Dim MaxDensity As Double
-        Dim NumDensities As Double
+        Dim NumDensities As Integer
         Dim TraceDone As Integer
         Dim Wide As Double
         Dim XMax As Double
@@ -169,9 +182,9 @@ Partial Module ScatterPlots
         Dim Value As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As ExtraLineStructure = Me
-            c.Line = CType(Line.Clone, LineGroupsStructure)
-            Return c
+            Dim cloned As ExtraLineStructure = Me
+            cloned.Line = CType(Line.Clone, LineGroupsStructure)
+            Return cloned
         End Function
     End Structure
 
@@ -180,44 +193,89 @@ Partial Module ScatterPlots
         Dim Transparency As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As FillFormatStructure = Me
-            c.Fill = CType(Fill.Clone, FillStructure)
-            Return c
+            Dim cloned As FillFormatStructure = Me
+            cloned.Fill = CType(Fill.Clone, FillStructure)
+            Return cloned
         End Function
     End Structure
 
     <Serializable()> Structure FillGroupsStructure : Implements ICloneable
-        Dim FormatSource As Double
+        Dim FormatSource As FENBEFEN.Enums._ObjectFormatSource
         Dim Group() As FillFormatStructure
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As FillGroupsStructure = Me
+            Dim cloned As FillGroupsStructure = Me
             If Group IsNot Nothing Then
-                c.Group = CType(Group.Clone, FillFormatStructure())
-                For i As Integer = 0 To Group.Length - 1
-                    c.Group(i) = CType(Group(i).Clone, FillFormatStructure)
+                cloned.Group = CType(Group.Clone, FillFormatStructure())
+                For index As Integer = 0 To Group.Length - 1
+                    cloned.Group(index) = CType(Group(index).Clone, FillFormatStructure)
                 Next
             End If
-            Return c
+            Return cloned
         End Function
 
         Friend Function Serialize() As String
             Dim d As String = ReportSettings.FieldDelimiter
-            Return FormatSource.ToString
+            Return CInt(FormatSource).ToString
         End Function
+
+        Friend Sub Defaults(ByVal fillColor As System.Drawing.Color)
+            Defaults(FENBEFEN.Enums._ObjectNumType.One, FENBEFEN.Enums._ObjectFormatSource.SingleBase, fillColor, 0)
+        End Sub
+
+        ''' <summary>
+        ''' One solid fill per group (a single one for _ObjectNumType.One), all of fillColor.
+        ''' </summary>
+        Friend Sub Defaults(ByVal numType As FENBEFEN.Enums._ObjectNumType, ByVal source As FENBEFEN.Enums._ObjectFormatSource, ByVal fillColor As System.Drawing.Color, ByVal fillTransparency As Integer)
+            FormatSource = source
+            ReDim Group(If(numType = FENBEFEN.Enums._ObjectNumType.One, 0, ReportSettings.MaxAvailableSymbols))
+            For i As Integer = 0 To Group.Length - 1
+                Group(i).Fill.Initialize(fillColor.ToArgb)
+                Group(i).Transparency = fillTransparency
+            Next
+        End Sub
     End Structure
 
     <Serializable()> Structure FillStructure : Implements ICloneable
+        Dim Angle As Single
         Dim Bounds As System.Drawing.RectangleF
         Dim BrushType As Integer
         Dim CenterFlag As Integer
+        Dim CenterX As Single
+        Dim CenterY As Single
+        Dim Color As Integer
+        Dim Color2 As Integer
         Dim GradientType As Integer
         Dim IsColorBar As Boolean
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As FillStructure = Me
-            Return c
+            Dim cloned As FillStructure = Me
+            Return cloned
         End Function
+
+        ''' <summary>
+        ''' A solid fill of the given ARGB color (white when none is given), or a gradient or hatch of
+        ''' kind brushKind between two colors at the given angle and center in percent.
+        ''' </summary>
+        Friend Sub Initialize(Optional ByVal argb As Integer = -1)
+            BrushType = 0
+            GradientType = 0
+            Color = argb
+            Color2 = argb
+            IsColorBar = False
+        End Sub
+
+        Friend Sub Initialize(ByVal brushKind As Integer, ByVal gradientAngle As Single, ByVal centerXPercent As Single, ByVal centerYPercent As Single, ByVal argb As Integer, ByVal argb2 As Integer, Optional ByVal centered As Integer = 0)
+            BrushType = brushKind
+            GradientType = brushKind
+            Angle = gradientAngle
+            CenterX = centerXPercent
+            CenterY = centerYPercent
+            Color = argb
+            Color2 = argb2
+            CenterFlag = centered
+            IsColorBar = False
+        End Sub
     End Structure
 
     <Serializable()> Structure FiveNumberSummaryType
@@ -227,7 +285,7 @@ Partial Module ScatterPlots
         Dim LowerAdjacent As Double
         Dim LowerSevere As Double
         Dim Mean As Double
-        Dim N As Double
+        Dim N As Integer
         Dim OuterFence As Double
         Dim OuterFencePcnt As Double
         Dim Percentile As Integer
@@ -245,12 +303,17 @@ Partial Module ScatterPlots
     <Serializable()> Structure FontType : Implements ICloneable
         Dim Angle As Integer
         Dim FontName As String
-        Dim Size As Double
+        Dim Size As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As FontType = Me
-            Return c
+            Dim cloned As FontType = Me
+            Return cloned
         End Function
+
+        Friend Sub LoadFont(ByVal source As System.Drawing.Font)
+            FontName = source.Name
+            Size = source.Size
+        End Sub
     End Structure
 
     <Serializable()> Structure GradientRow
@@ -262,19 +325,40 @@ Partial Module ScatterPlots
     <Serializable()> Structure GridParmsType : Implements ICloneable
         Dim Active As Integer
         Dim Color As Integer
+        Dim Length As Integer
+        Dim Position As Integer
         Dim Width As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As GridParmsType = Me
-            Return c
+            Dim cloned As GridParmsType = Me
+            Return cloned
         End Function
 
         Friend Function Serialize() As String
             Dim d As String = ReportSettings.FieldDelimiter
             Return Active.ToString & d & _
                 Color.ToString & d & _
+                Length.ToString & d & _
+                Position.ToString & d & _
                 Width.ToString
         End Function
+
+        ''' <summary>
+        ''' Sets a grid line or tick mark: active flag only, or active, width, length, position and color.
+        ''' </summary>
+        Friend Sub Defaults(ByVal isActive As Integer)
+            Active = isActive
+            Width = 1
+            Color = System.Drawing.Color.LightGray.ToArgb
+        End Sub
+
+        Friend Sub Defaults(ByVal isActive As Integer, ByVal lineWidth As Integer, ByVal tickLength As Integer, ByVal tickPosition As Integer, ByVal lineColor As System.Drawing.Color)
+            Active = isActive
+            Width = lineWidth
+            Length = tickLength
+            Position = tickPosition
+            Color = lineColor.ToArgb
+        End Sub
     End Structure
 
     <Serializable()> Structure GroupStatistics
@@ -305,17 +389,26 @@ Partial Module ScatterPlots
         Dim OrigLabel() As String
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As GSParmsType = Me
-            If ActiveLabel IsNot Nothing Then c.ActiveLabel = CType(ActiveLabel.Clone, String())
-            If LineUpDown IsNot Nothing Then c.LineUpDown = CType(LineUpDown.Clone, Integer())
-            If OrigLabel IsNot Nothing Then c.OrigLabel = CType(OrigLabel.Clone, String())
-            Return c
+            Dim cloned As GSParmsType = Me
+            If ActiveLabel IsNot Nothing Then cloned.ActiveLabel = CType(ActiveLabel.Clone, String())
+            If LineUpDown IsNot Nothing Then cloned.LineUpDown = CType(LineUpDown.Clone, Integer())
+            If OrigLabel IsNot Nothing Then cloned.OrigLabel = CType(OrigLabel.Clone, String())
+            Return cloned
         End Function
+
+        ''' <summary>Ten empty look labels and line directions, nothing crossed.</summary>
+        Friend Sub Initialize()
+            ReDim ActiveLabel(9)
+            ReDim OrigLabel(9)
+            ReDim LineUpDown(9)
+            CrossedEfficacy = 0
+            CrossedFutility = 0
+        End Sub
     End Structure
 
     <Serializable()> Structure LabelSubstitutesType : Implements ICloneable
         Dim D As String
-        Dim Distribution As String
+        Dim Distribution As Double
         Dim G As String
         Dim GV As String
         Dim M As String
@@ -334,9 +427,25 @@ Partial Module ScatterPlots
         Dim ZVar As String
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As LabelSubstitutesType = Me
-            Return c
+            Dim cloned As LabelSubstitutesType = Me
+            Return cloned
         End Function
+
+        ''' <summary>Every substitute label empty and both variable data types 0.</summary>
+        Friend Sub Initialize()
+            D = "" : Distribution = "" : G = "" : GV = "" : M = "" : Model = "" : S = ""
+            T = "" : T1 = "" : T2 = "" : X = "" : XVar = "" : Y = "" : YVar = "" : Z = "" : ZVar = ""
+            XVarDataType = 0
+            YVarDataType = 0
+        End Sub
+
+        Friend Sub Clear()
+            Initialize()
+        End Sub
+
+        Friend Sub c47220991fccaae72dc4658ccf2322dd2()
+            Initialize()
+        End Sub
     End Structure
 
     <Serializable()> Structure LegendBPType : Implements ICloneable
@@ -348,14 +457,14 @@ Partial Module ScatterPlots
         Dim Version As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As LegendBPType = Me
+            Dim cloned As LegendBPType = Me
             If Lab IsNot Nothing Then
-                c.Lab = CType(Lab.Clone, LegendLabelType())
-                For i As Integer = 0 To Lab.Length - 1
-                    c.Lab(i) = CType(Lab(i).Clone, LegendLabelType)
+                cloned.Lab = CType(Lab.Clone, LegendLabelType())
+                For index As Integer = 0 To Lab.Length - 1
+                    cloned.Lab(index) = CType(Lab(index).Clone, LegendLabelType)
                 Next
             End If
-            Return c
+            Return cloned
         End Function
 
         Friend Function Serialize() As String
@@ -370,18 +479,18 @@ Partial Module ScatterPlots
 
     <Serializable()> Structure LegendEntryType
         Dim Height As Double
-        Dim HortSymbol As Single
+        Dim HortSymbol As Double
         Dim HortText As Double
-        Dim MaxHeight As Single
+        Dim MaxHeight As Double
         Dim MaxTitleHeight As Integer
-        Dim SymbolSpace As Double
-        Dim TitleHeight As Single
-        Dim TitleWidth As Single
+        Dim SymbolSpace As Integer
+        Dim TitleHeight As Double
+        Dim TitleWidth As Double
         Dim Vert As Double
         Dim VerticalSpace As Double
-        Dim WidthEntry As Single
-        Dim WidthSymbol As Single
-        Dim WidthText As Single
+        Dim WidthEntry As Double
+        Dim WidthSymbol As Double
+        Dim WidthText As Double
     End Structure
 
     <Serializable()> Structure LegendLabelsType
@@ -400,7 +509,7 @@ Partial Module ScatterPlots
         Dim CustomTitle As Integer
         Dim CustomWidth As Integer
         Dim LabelOrder As Integer
-        Dim Length As Single
+        Dim Length As Integer
         Dim LineLength As Double
         Dim LineWidth As Double
         Dim NewColumn As Integer
@@ -409,23 +518,23 @@ Partial Module ScatterPlots
         Dim ShowGroup As Boolean
         Dim ShowSymbols As Integer
         Dim ShowVertSpace As Integer
-        Dim SymbolSize As Double
-        Dim SymRadius As Single
+        Dim SymbolSize As Integer
+        Dim SymRadius As Double
         Dim SymRadiusTrend As Double
-        Dim THeight As Single
+        Dim THeight As Double
         Dim Title As TextLineStructure
-        Dim TitleHeight As Single
-        Dim TitleWidth As Single
-        Dim TWidth As Single
+        Dim TitleHeight As Double
+        Dim TitleWidth As Double
+        Dim TWidth As Double
         Dim TxT As TextLineStructure
-        Dim VerticalSpace As Double
-        Dim Width As Single
+        Dim VerticalSpace As Integer
+        Dim Width As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As LegendLabelType = Me
-            c.Title = CType(Title.Clone, TextLineStructure)
-            c.TxT = CType(TxT.Clone, TextLineStructure)
-            Return c
+            Dim cloned As LegendLabelType = Me
+            cloned.Title = CType(Title.Clone, TextLineStructure)
+            cloned.TxT = CType(TxT.Clone, TextLineStructure)
+            Return cloned
         End Function
     End Structure
 
@@ -444,91 +553,91 @@ Partial Module ScatterPlots
         Dim GLabSymDisplayType As Integer
         Dim GLabUseActualSymSize As Integer
         Dim GroupOrder() As Integer
-        Dim Height As Double
-        Dim HortPosition As Single
+        Dim Height As Integer
+        Dim HortPosition As Double
         Dim Inside As Integer
         Dim Label As TextLineStructure
         Dim Label2 As TextLineStructure
-        Dim Left As Double
-        Dim Margin() As Double
-        Dim MarginInside() As Double
+        Dim Left As Integer
+        Dim Margin() As Integer
+        Dim MarginInside() As Integer
         Dim MarginInsideBetweenColumns As Integer
         Dim MarginInsideBetweenSymText As Integer
-        Dim MaxBoxHeight As Single
-        Dim MaxTHeight As Single
+        Dim MaxBoxHeight As Double
+        Dim MaxTHeight As Double
         Dim NumColumns As Integer
         Dim NumEntries As Integer
         Dim NumEntryOrder As Integer
         Dim NumGLab As Integer
-        Dim NumGroups As Double
+        Dim NumGroups As Integer
         Dim NumSLab As Integer
         Dim NumTLab As Integer
         Dim NumVLab As Integer
         Dim Order As Integer
         Dim Orientation As Integer
         Dim Position As Integer
-        Dim ShiftH As Double
-        Dim ShiftV As Double
-        Dim ShowFill As Boolean
-        Dim ShowFrame As Boolean
+        Dim ShiftH As Integer
+        Dim ShiftV As Integer
+        Dim ShowFill As Integer
+        Dim ShowFrame As Integer
         Dim ShowGroups As Integer
         Dim ShowLegend As Integer
         Dim SLab() As LegendLabelType
         Dim SLabColorSource As Integer
         Dim SLabDisplayAsSquares As Integer
         Dim SLabUseActualSymSize As Integer
-        Dim SpacingAfter As Double
-        Dim SpacingBefore As Double
+        Dim SpacingAfter As Integer
+        Dim SpacingBefore As Integer
         Dim THeightTitle As Double
         Dim TLab() As LegendLabelType
         Dim TLabColorSource As Integer
         Dim TLabWidthSource As Integer
-        Dim Top As Double
+        Dim Top As Integer
         Dim Transparency As Integer
         Dim VertPosition As Double
         Dim VertSpacingType As Integer
         Dim VLab() As LegendLabelType
         Dim VLabColorSource As Integer
         Dim VLabWidthSource As Integer
-        Dim Width As Double
+        Dim Width As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As LegendType = Me
-            If Entry IsNot Nothing Then c.Entry = CType(Entry.Clone, LegendEntryType())
-            If EntryOrder IsNot Nothing Then c.EntryOrder = CType(EntryOrder.Clone, Integer())
-            c.Fill = CType(Fill.Clone, FillGroupsStructure)
-            c.Frame = CType(Frame.Clone, LineGroupsStructure)
-            c.FrameAddEnds = CType(FrameAddEnds.Clone, LineAddEndsType)
+            Dim cloned As LegendType = Me
+            If Entry IsNot Nothing Then cloned.Entry = CType(Entry.Clone, LegendEntryType())
+            If EntryOrder IsNot Nothing Then cloned.EntryOrder = CType(EntryOrder.Clone, Integer())
+            cloned.Fill = CType(Fill.Clone, FillGroupsStructure)
+            cloned.Frame = CType(Frame.Clone, LineGroupsStructure)
+            cloned.FrameAddEnds = CType(FrameAddEnds.Clone, LineAddEndsType)
             If GLab IsNot Nothing Then
-                c.GLab = CType(GLab.Clone, LegendLabelType())
-                For i As Integer = 0 To GLab.Length - 1
-                    c.GLab(i) = CType(GLab(i).Clone, LegendLabelType)
+                cloned.GLab = CType(GLab.Clone, LegendLabelType())
+                For index As Integer = 0 To GLab.Length - 1
+                    cloned.GLab(index) = CType(GLab(index).Clone, LegendLabelType)
                 Next
             End If
-            If GroupOrder IsNot Nothing Then c.GroupOrder = CType(GroupOrder.Clone, Integer())
-            c.Label = CType(Label.Clone, TextLineStructure)
-            c.Label2 = CType(Label2.Clone, TextLineStructure)
-            If Margin IsNot Nothing Then c.Margin = CType(Margin.Clone, Double())
-            If MarginInside IsNot Nothing Then c.MarginInside = CType(MarginInside.Clone, Double())
+            If GroupOrder IsNot Nothing Then cloned.GroupOrder = CType(GroupOrder.Clone, Integer())
+            cloned.Label = CType(Label.Clone, TextLineStructure)
+            cloned.Label2 = CType(Label2.Clone, TextLineStructure)
+            If Margin IsNot Nothing Then cloned.Margin = CType(Margin.Clone, Integer())
+            If MarginInside IsNot Nothing Then cloned.MarginInside = CType(MarginInside.Clone, Integer())
             If SLab IsNot Nothing Then
-                c.SLab = CType(SLab.Clone, LegendLabelType())
-                For i As Integer = 0 To SLab.Length - 1
-                    c.SLab(i) = CType(SLab(i).Clone, LegendLabelType)
+                cloned.SLab = CType(SLab.Clone, LegendLabelType())
+                For index As Integer = 0 To SLab.Length - 1
+                    cloned.SLab(index) = CType(SLab(index).Clone, LegendLabelType)
                 Next
             End If
             If TLab IsNot Nothing Then
-                c.TLab = CType(TLab.Clone, LegendLabelType())
-                For i As Integer = 0 To TLab.Length - 1
-                    c.TLab(i) = CType(TLab(i).Clone, LegendLabelType)
+                cloned.TLab = CType(TLab.Clone, LegendLabelType())
+                For index As Integer = 0 To TLab.Length - 1
+                    cloned.TLab(index) = CType(TLab(index).Clone, LegendLabelType)
                 Next
             End If
             If VLab IsNot Nothing Then
-                c.VLab = CType(VLab.Clone, LegendLabelType())
-                For i As Integer = 0 To VLab.Length - 1
-                    c.VLab(i) = CType(VLab(i).Clone, LegendLabelType)
+                cloned.VLab = CType(VLab.Clone, LegendLabelType())
+                For index As Integer = 0 To VLab.Length - 1
+                    cloned.VLab(index) = CType(VLab(index).Clone, LegendLabelType)
                 Next
             End If
-            Return c
+            Return cloned
         End Function
 
         Friend Function Serialize() As String
@@ -584,6 +693,29 @@ Partial Module ScatterPlots
                 VLabWidthSource.ToString & d & _
                 Width.ToString
         End Function
+
+        ''' <summary>An inactive legend with a white fill, a thin black frame and no entries.</summary>
+        Friend Sub Reset()
+            Active = 0
+            ShowLegend = 0
+            NumEntries = 0
+            NumGLab = 0 : NumSLab = 0 : NumTLab = 0 : NumVLab = 0
+            ReDim Entry(0)
+            ReDim GLab(0)
+            ReDim SLab(0)
+            ReDim TLab(0)
+            ReDim VLab(0)
+            ReDim EntryOrder(0)
+            ReDim GroupOrder(0)
+            ReDim Margin(3)
+            ReDim MarginInside(3)
+            Fill.Defaults(System.Drawing.Color.White)
+            Frame.Defaults(FENBEFEN.Enums._ObjectNumType.One, FENBEFEN.Enums._LineDirection.Diagonal, 1, System.Drawing.Color.Black)
+            FrameAddEnds.Defaults(0)
+            Label.Initialize()
+            Label2.Initialize()
+            NumColumns = 1
+        End Sub
     End Structure
 
     <Serializable()> Structure Line1Type : Implements ICloneable
@@ -593,10 +725,10 @@ Partial Module ScatterPlots
         Dim Txt As String
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As Line1Type = Me
-            c.Line = CType(Line.Clone, LineGroupsStructure)
-            c.LineAddEnds = CType(LineAddEnds.Clone, LineAddEndsType)
-            Return c
+            Dim cloned As Line1Type = Me
+            cloned.Line = CType(Line.Clone, LineGroupsStructure)
+            cloned.LineAddEnds = CType(LineAddEnds.Clone, LineAddEndsType)
+            Return cloned
         End Function
 
         Friend Function Serialize() As String
@@ -611,31 +743,64 @@ Partial Module ScatterPlots
         Dim AddToStart As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As LineAddEndsType = Me
-            Return c
+            Dim cloned As LineAddEndsType = Me
+            Return cloned
         End Function
+
+        Friend Sub Defaults(ByVal addEnds As Integer)
+            AddToStart = addEnds
+            AddToEnd = addEnds
+        End Sub
     End Structure
 
     <Serializable()> Structure LineGroupsStructure : Implements ICloneable
         Dim Active As Integer
-        Dim FormatSource As Double
+        Dim FormatSource As FENBEFEN.Enums._ObjectFormatSource
         Dim Group() As LineStructure
         Dim Grp As Integer
+        Dim LineDirection As FENBEFEN.Enums._LineDirection
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As LineGroupsStructure = Me
+            Dim cloned As LineGroupsStructure = Me
             If Group IsNot Nothing Then
-                c.Group = CType(Group.Clone, LineStructure())
-                For i As Integer = 0 To Group.Length - 1
-                    c.Group(i) = CType(Group(i).Clone, LineStructure)
+                cloned.Group = CType(Group.Clone, LineStructure())
+                For index As Integer = 0 To Group.Length - 1
+                    cloned.Group(index) = CType(Group(index).Clone, LineStructure)
                 Next
             End If
-            Return c
+            Return cloned
         End Function
+
+        ''' <summary>
+        ''' One solid line per group (a single one for _ObjectNumType.One) of the given width and color.
+        ''' </summary>
+        Friend Sub Defaults(ByVal numType As FENBEFEN.Enums._ObjectNumType, ByVal direction As FENBEFEN.Enums._LineDirection, ByVal lineWidth As Integer, ByVal lineColor As System.Drawing.Color)
+            Active = 1
+            LineDirection = direction
+            FormatSource = FENBEFEN.Enums._ObjectFormatSource.SingleBase
+            ReDim Group(If(numType = FENBEFEN.Enums._ObjectNumType.One, 0, ReportSettings.MaxAvailableSymbols))
+            For i As Integer = 0 To Group.Length - 1
+                Group(i).Fill.Initialize(lineColor.ToArgb)
+                Group(i).Style.Width = lineWidth
+                Group(i).Style.Pattern.PatternChoice = 0
+                Group(i).Transparency = 0
+            Next
+        End Sub
+
+        Friend Sub Defaults(ByVal numType As FENBEFEN.Enums._ObjectNumType, ByVal source As FENBEFEN.Enums._ObjectFormatSource, ByVal isActive As Integer, ByVal pattern As Integer, ByVal beginArrow As Integer, ByVal endArrow As Integer, ByVal lineWidth As Integer, ByVal lineColor As System.Drawing.Color)
+            Defaults(numType, FENBEFEN.Enums._LineDirection.Horizontal, lineWidth, lineColor)
+            Active = isActive
+            FormatSource = source
+            For i As Integer = 0 To Group.Length - 1
+                Group(i).Style.Pattern.PatternChoice = pattern
+                Group(i).Style.BeginArrow = beginArrow
+                Group(i).Style.EndArrow = endArrow
+            Next
+        End Sub
     End Structure
 
     <Serializable()> Structure LinePatternType
-        Dim PatternChoice As Double
+        Dim PatternChoice As Integer
     End Structure
 
     <Serializable()> Structure LinePlotArrayType
@@ -664,22 +829,22 @@ Partial Module ScatterPlots
         Dim Transparency As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As LineStructure = Me
-            c.Fill = CType(Fill.Clone, FillStructure)
-            c.Style = CType(Style.Clone, LineStyleType)
-            Return c
+            Dim cloned As LineStructure = Me
+            cloned.Fill = CType(Fill.Clone, FillStructure)
+            cloned.Style = CType(Style.Clone, LineStyleType)
+            Return cloned
         End Function
     End Structure
 
     <Serializable()> Structure LineStyleType : Implements ICloneable
-        Dim BeginArrow As Double
-        Dim EndArrow As Double
+        Dim BeginArrow As Integer
+        Dim EndArrow As Integer
         Dim Pattern As LinePatternType
-        Dim Width As Double
+        Dim Width As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As LineStyleType = Me
-            Return c
+            Dim cloned As LineStyleType = Me
+            Return cloned
         End Function
     End Structure
 
@@ -690,8 +855,8 @@ Partial Module ScatterPlots
         Dim Y1 As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As LineType = Me
-            Return c
+            Dim cloned As LineType = Me
+            Return cloned
         End Function
 
         Friend Function Serialize() As String
@@ -705,57 +870,57 @@ Partial Module ScatterPlots
 
     <Serializable()> Structure MetaType : Implements ICloneable
         Dim AxisExactLoc() As Double
-        Dim AxisLabelLoc() As Double
-        Dim AxisLineLoc() As Double
-        Dim AxisLoc() As Double
-        Dim Bottom As Double
+        Dim AxisLabelLoc() As Integer
+        Dim AxisLineLoc() As Integer
+        Dim AxisLoc() As Integer
+        Dim Bottom As Integer
         Dim HiGrp As Integer
         Dim HiHort As Integer
         Dim HiNum As Integer
         Dim HiVert As Integer
         Dim HortDirection As Integer
         Dim iAxisActive() As Integer
-        Dim iExtend() As Double
+        Dim iExtend() As Integer
         Dim iExtendActive() As Integer
         Dim Intercept() As Double
-        Dim iPlot() As Double
+        Dim iPlot() As Integer
         Dim iX As Integer
         Dim iY As Integer
-        Dim LegendLength As Double
-        Dim LegendTop As Double
+        Dim LegendLength As Integer
+        Dim LegendTop As Integer
         Dim LoGrp As Integer
         Dim LoHort As Integer
         Dim LoNum As Integer
         Dim LoVert As Integer
         Dim Max() As Double
         Dim Min() As Double
-        Dim RightEdge As Double
+        Dim RightEdge As Integer
         Dim Rotated As Boolean
         Dim ShowAxis() As Double
-        Dim ShowLegend As Boolean
+        Dim ShowLegend As Integer
         Dim Slope() As Double
         Dim Title1() As String
         Dim Title2() As String
         Dim VertDirection As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As MetaType = Me
-            If AxisExactLoc IsNot Nothing Then c.AxisExactLoc = CType(AxisExactLoc.Clone, Double())
-            If AxisLabelLoc IsNot Nothing Then c.AxisLabelLoc = CType(AxisLabelLoc.Clone, Double())
-            If AxisLineLoc IsNot Nothing Then c.AxisLineLoc = CType(AxisLineLoc.Clone, Double())
-            If AxisLoc IsNot Nothing Then c.AxisLoc = CType(AxisLoc.Clone, Double())
-            If iAxisActive IsNot Nothing Then c.iAxisActive = CType(iAxisActive.Clone, Integer())
-            If iExtend IsNot Nothing Then c.iExtend = CType(iExtend.Clone, Double())
-            If iExtendActive IsNot Nothing Then c.iExtendActive = CType(iExtendActive.Clone, Integer())
-            If Intercept IsNot Nothing Then c.Intercept = CType(Intercept.Clone, Double())
-            If iPlot IsNot Nothing Then c.iPlot = CType(iPlot.Clone, Double())
-            If Max IsNot Nothing Then c.Max = CType(Max.Clone, Double())
-            If Min IsNot Nothing Then c.Min = CType(Min.Clone, Double())
-            If ShowAxis IsNot Nothing Then c.ShowAxis = CType(ShowAxis.Clone, Double())
-            If Slope IsNot Nothing Then c.Slope = CType(Slope.Clone, Double())
-            If Title1 IsNot Nothing Then c.Title1 = CType(Title1.Clone, String())
-            If Title2 IsNot Nothing Then c.Title2 = CType(Title2.Clone, String())
-            Return c
+            Dim cloned As MetaType = Me
+            If AxisExactLoc IsNot Nothing Then cloned.AxisExactLoc = CType(AxisExactLoc.Clone, Double())
+            If AxisLabelLoc IsNot Nothing Then cloned.AxisLabelLoc = CType(AxisLabelLoc.Clone, Integer())
+            If AxisLineLoc IsNot Nothing Then cloned.AxisLineLoc = CType(AxisLineLoc.Clone, Integer())
+            If AxisLoc IsNot Nothing Then cloned.AxisLoc = CType(AxisLoc.Clone, Integer())
+            If iAxisActive IsNot Nothing Then cloned.iAxisActive = CType(iAxisActive.Clone, Integer())
+            If iExtend IsNot Nothing Then cloned.iExtend = CType(iExtend.Clone, Integer())
+            If iExtendActive IsNot Nothing Then cloned.iExtendActive = CType(iExtendActive.Clone, Integer())
+            If Intercept IsNot Nothing Then cloned.Intercept = CType(Intercept.Clone, Double())
+            If iPlot IsNot Nothing Then cloned.iPlot = CType(iPlot.Clone, Integer())
+            If Max IsNot Nothing Then cloned.Max = CType(Max.Clone, Double())
+            If Min IsNot Nothing Then cloned.Min = CType(Min.Clone, Double())
+            If ShowAxis IsNot Nothing Then cloned.ShowAxis = CType(ShowAxis.Clone, Double())
+            If Slope IsNot Nothing Then cloned.Slope = CType(Slope.Clone, Double())
+            If Title1 IsNot Nothing Then cloned.Title1 = CType(Title1.Clone, String())
+            If Title2 IsNot Nothing Then cloned.Title2 = CType(Title2.Clone, String())
+            Return cloned
         End Function
 
         Friend Function Serialize() As String
@@ -779,6 +944,57 @@ Partial Module ScatterPlots
                 ShowLegend.ToString & d & _
                 VertDirection.ToString
         End Function
+
+        ''' <summary>
+        ''' Allocates the four axis slots (0 and 1 vertical, 2 and 3 horizontal) and clears the layout.
+        ''' </summary>
+        Friend Sub Reset()
+            ReDim AxisLoc(3)
+            ReDim AxisLineLoc(3)
+            ReDim AxisLabelLoc(3)
+            ReDim AxisExactLoc(3)
+            ReDim iExtend(3)
+            ReDim iExtendActive(3)
+            ReDim iAxisActive(3)
+            ReDim Intercept(3)
+            ReDim Slope(3)
+            ReDim Max(3)
+            ReDim Min(3)
+            ReDim iPlot(3)
+            ReDim ShowAxis(3)
+            ReDim Title1(3)
+            ReDim Title2(3)
+            Bottom = 0
+            RightEdge = 0
+            LegendLength = 0
+            LegendTop = 0
+            ShowLegend = False
+        End Sub
+
+        ''' <summary>
+        ''' Clears the layout and sets the axis roles for an orientation: 0 puts X on the horizontal
+        ''' axes (2, 3) and Y on the vertical ones (0, 1); 1 swaps them and marks the plot Rotated.
+        ''' </summary>
+        Friend Sub Initialize(ByVal orientation As Integer)
+            Reset()
+            If orientation = 1 Then
+                HiGrp = 1 : LoGrp = 0 : LoNum = 3 : HiNum = 2
+                HiHort = HiNum : LoHort = LoNum : HiVert = HiGrp : LoVert = LoGrp
+                HortDirection = 5 : VertDirection = 3
+                iX = 0 : iY = 2
+                Rotated = True
+            Else
+                HiGrp = 2 : LoGrp = 3 : LoNum = 0 : HiNum = 1
+                HiHort = HiGrp : LoHort = LoGrp : HiVert = HiNum : LoVert = LoNum
+                HortDirection = 3 : VertDirection = 5
+                iX = 2 : iY = 0
+                Rotated = False
+            End If
+        End Sub
+
+        Friend Sub cece52caa8bd58ff0c8649637cc8e17c0(ByVal orientation As Integer)
+            Initialize(orientation)
+        End Sub
     End Structure
 
     <Serializable()> Structure NumberFormatType
@@ -786,6 +1002,24 @@ Partial Module ScatterPlots
         Dim NumCustomDecimals As Integer
         Dim NumDecimals As Integer
         Dim OutNumberFormatString As String
+
+        ''' <summary>
+        ''' Automatic decimals, or the given number of custom decimals when it is above zero.
+        ''' </summary>
+        Friend Sub Defaults(ByVal customDecimals As Integer)
+            NumCustomDecimals = customDecimals
+            DecimalsAuto = customDecimals <= 0
+            NumDecimals = customDecimals
+            c71ab737ba43c27871cb9ee614cf112b0()
+        End Sub
+
+        ''' <summary>
+        ''' Rebuilds OutNumberFormatString from the decimals settings.
+        ''' </summary>
+        Friend Sub c71ab737ba43c27871cb9ee614cf112b0()
+            If Not DecimalsAuto Then NumDecimals = NumCustomDecimals
+            OutNumberFormatString = If(DecimalsAuto, "G", "F" & Math.Max(NumDecimals, 0).ToString)
+        End Sub
     End Structure
 
     <Serializable()> Structure PenType
@@ -844,12 +1078,12 @@ Partial Module ScatterPlots
     <Serializable()> Structure PlotArrayType : Implements ICloneable
         Dim ErrY As ErrorBoundsType
         Dim F As Double
-        Dim Group As Double
-        Dim Grp1 As Double
+        Dim Group As Integer
+        Dim Grp1 As Integer
         Dim Grp2 As Integer
-        Dim GS As SpInParmsType
+        Dim GS() As SpInParmsType
         Dim Resid As Double
-        Dim Row As Double
+        Dim Row As Integer
         Dim RStudent As Double
         Dim Subject As Integer
         Dim Text As String
@@ -860,10 +1094,15 @@ Partial Module ScatterPlots
         Dim Z As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As PlotArrayType = Me
-            c.GS = CType(GS.Clone, SpInParmsType)
-            If XYData IsNot Nothing Then c.XYData = CType(XYData.Clone, Double())
-            Return c
+            Dim cloned As PlotArrayType = Me
+            If GS IsNot Nothing Then
+                cloned.GS = CType(GS.Clone, SpInParmsType())
+                For index As Integer = 0 To GS.Length - 1
+                    cloned.GS(index) = CType(GS(index).Clone, SpInParmsType)
+                Next
+            End If
+            If XYData IsNot Nothing Then cloned.XYData = CType(XYData.Clone, Double())
+            Return cloned
         End Function
     End Structure
 
@@ -872,25 +1111,25 @@ Partial Module ScatterPlots
         Dim BackgroundFrame As LineGroupsStructure
         Dim BackgroundFrameAddEnds As LineAddEndsType
         Dim BackgroundTransparency As Integer
-        Dim DataHeight As Double
-        Dim DataLabelVar As Boolean
-        Dim DataWidth As Double
+        Dim DataHeight As Integer
+        Dim DataLabelVar As Integer
+        Dim DataWidth As Integer
         Dim GroupVars() As Integer
         Dim InteriorFill As FillGroupsStructure
         Dim InteriorTransparency As Integer
         Dim iX As Integer
         Dim iY As Integer
-        Dim LogScale() As Integer
-        Dim Margin() As Double
+        Dim LogScale() As Double
+        Dim Margin() As Integer
         Dim MaxGroupVars As Double
         Dim N As Integer
-        Dim NumGroups As Double
+        Dim NumGroups As Integer
         Dim NumGroupVars As Integer
         Dim Orientation As Integer
         Dim Overlay As Integer
-        Dim ShowBackgroundFill As Boolean
-        Dim ShowBackgroundFrame As Boolean
-        Dim ShowInteriorFill As Boolean
+        Dim ShowBackgroundFill As Integer
+        Dim ShowBackgroundFrame As Integer
+        Dim ShowInteriorFill As Integer
         Dim ShowSliceBorder As Boolean
         Dim ShowSliceFill As Boolean
         Dim SliceDirection As Double
@@ -906,15 +1145,15 @@ Partial Module ScatterPlots
         Dim ZMin As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As PlotDataType = Me
-            c.BackgroundFill = CType(BackgroundFill.Clone, FillGroupsStructure)
-            c.BackgroundFrame = CType(BackgroundFrame.Clone, LineGroupsStructure)
-            c.BackgroundFrameAddEnds = CType(BackgroundFrameAddEnds.Clone, LineAddEndsType)
-            If GroupVars IsNot Nothing Then c.GroupVars = CType(GroupVars.Clone, Integer())
-            c.InteriorFill = CType(InteriorFill.Clone, FillGroupsStructure)
-            If LogScale IsNot Nothing Then c.LogScale = CType(LogScale.Clone, Integer())
-            If Margin IsNot Nothing Then c.Margin = CType(Margin.Clone, Double())
-            Return c
+            Dim cloned As PlotDataType = Me
+            cloned.BackgroundFill = CType(BackgroundFill.Clone, FillGroupsStructure)
+            cloned.BackgroundFrame = CType(BackgroundFrame.Clone, LineGroupsStructure)
+            cloned.BackgroundFrameAddEnds = CType(BackgroundFrameAddEnds.Clone, LineAddEndsType)
+            If GroupVars IsNot Nothing Then cloned.GroupVars = CType(GroupVars.Clone, Integer())
+            cloned.InteriorFill = CType(InteriorFill.Clone, FillGroupsStructure)
+            If LogScale IsNot Nothing Then cloned.LogScale = CType(LogScale.Clone, Double())
+            If Margin IsNot Nothing Then cloned.Margin = CType(Margin.Clone, Integer())
+            Return cloned
         End Function
 
         Friend Function Serialize() As String
@@ -951,6 +1190,34 @@ Partial Module ScatterPlots
                 ZMax.ToString & d & _
                 ZMin.ToString
         End Function
+
+        ''' <summary>White background and interior, a black frame, no groups and empty ranges.</summary>
+        Friend Sub Reset()
+            N = 0
+            NumGroups = 0
+            NumGroupVars = 0
+            XMin = 0 : XMax = 0 : YMin = 0 : YMax = 0 : ZMin = 0 : ZMax = 0
+            ReDim Margin(3)
+            ReDim LogScale(3)
+            ReDim GroupVars(0)
+            BackgroundFill.Defaults(System.Drawing.Color.White)
+            InteriorFill.Defaults(System.Drawing.Color.White)
+            BackgroundFrame.Defaults(FENBEFEN.Enums._ObjectNumType.One, FENBEFEN.Enums._LineDirection.Diagonal, 1, System.Drawing.Color.Black)
+            BackgroundFrameAddEnds.Defaults(0)
+            ShowBackgroundFill = True
+            ShowInteriorFill = True
+            ShowBackgroundFrame = False
+            BackgroundTransparency = 0
+            InteriorTransparency = 0
+        End Sub
+
+        Friend Sub Initialize()
+            Reset()
+        End Sub
+
+        Friend Sub c0185d3d3b167029fca4d233eb6979518()
+            Reset()
+        End Sub
     End Structure
 
     <Serializable()> Structure PointApiType
@@ -959,7 +1226,7 @@ Partial Module ScatterPlots
     End Structure
 
     <Serializable()> Structure RefStructure : Implements ICloneable
-        Dim Active As Boolean
+        Dim Active As Integer
         Dim Characters As Integer
         Dim DataMax As Double
         Dim DataMaxNice As Double
@@ -969,9 +1236,9 @@ Partial Module ScatterPlots
         Dim ExtendMinorTicks As Integer
         Dim Format As NumberFormatType
         Dim Label As TextLineStructure
-        Dim LabHeight As Single
-        Dim LabWidth As Single
-        Dim MajorCount As Double
+        Dim LabHeight As Double
+        Dim LabWidth As Double
+        Dim MajorCount As Integer
         Dim MajorCountIn As Integer
         Dim MajorList As String
         Dim MajorType As Integer
@@ -995,7 +1262,7 @@ Partial Module ScatterPlots
         Dim MinPlot As Double
         Dim MinRefPt As Double
         Dim MinRefPtStr As String
-        Dim NMajor As Double
+        Dim NMajor As Integer
         Dim NMinor As Integer
         Dim NumRefs As Integer
         Dim RefLab() As String
@@ -1005,13 +1272,13 @@ Partial Module ScatterPlots
         Dim XMinor() As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As RefStructure = Me
-            c.Label = CType(Label.Clone, TextLineStructure)
-            If RefLab IsNot Nothing Then c.RefLab = CType(RefLab.Clone, String())
-            If RefValue IsNot Nothing Then c.RefValue = CType(RefValue.Clone, Integer())
-            If XMajor IsNot Nothing Then c.XMajor = CType(XMajor.Clone, Integer())
-            If XMinor IsNot Nothing Then c.XMinor = CType(XMinor.Clone, Double())
-            Return c
+            Dim cloned As RefStructure = Me
+            cloned.Label = CType(Label.Clone, TextLineStructure)
+            If RefLab IsNot Nothing Then cloned.RefLab = CType(RefLab.Clone, String())
+            If RefValue IsNot Nothing Then cloned.RefValue = CType(RefValue.Clone, Integer())
+            If XMajor IsNot Nothing Then cloned.XMajor = CType(XMajor.Clone, Integer())
+            If XMinor IsNot Nothing Then cloned.XMinor = CType(XMinor.Clone, Double())
+            Return cloned
         End Function
     End Structure
 
@@ -1025,8 +1292,8 @@ Partial Module ScatterPlots
         Dim AlternateBinFill1 As FillStructure
         Dim AlternateBinFill2 As FillStructure
         Dim Axis() As AxisParmsType
-        Dim BinOffset As Single
-        Dim BinOffsetData As Single
+        Dim BinOffset As Double
+        Dim BinOffsetData As Double
         Dim DataType As Integer
         Dim Direction As Integer
         Dim ExtraLineAddEnds() As LineAddEndsType
@@ -1037,50 +1304,50 @@ Partial Module ScatterPlots
         Dim GroupDisplay As Integer
         Dim HistogramBasePercent As Double
         Dim InteriorObjects As Integer
-        Dim InteriorObjectsBins As Double
+        Dim InteriorObjectsBins As Integer
         Dim InteriorObjectsBorders As ActiveLineStructure
         Dim InteriorObjectsFills As FillGroupsStructure
-        Dim InteriorObjectsMax As Single
+        Dim InteriorObjectsMax As Double
         Dim InteriorObjectsRadius As Double
         Dim Labs As TitlesStructure
         Dim Legend As LegendType
         Dim Line() As ActiveLineStructure
         Dim MagnitudeCircles As LineGroupsStructure
-        Dim MagnitudeLabelAngle As Single
+        Dim MagnitudeLabelAngle As Double
         Dim MagnitudeLabelFont As FontType
         Dim MagnitudeLabelFormat As NumberFormatType
-        Dim MagnitudeLabelShiftHorizontal As Single
-        Dim MagnitudeLabelShiftVertical As Single
+        Dim MagnitudeLabelShiftHorizontal As Double
+        Dim MagnitudeLabelShiftVertical As Double
         Dim MagnitudeLine As LineGroupsStructure
         Dim MagnitudeType As Integer
-        Dim MeanLineRadius As Single
+        Dim MeanLineRadius As Double
         Dim MeanLines As ActiveLineStructure
-        Dim MeanSymbolRadius As Single
+        Dim MeanSymbolRadius As Double
         Dim MeanSymbols As Double
         Dim Meta As MetaType
         Dim MFName As String
         Dim NumExtraLines As Double
         Dim NumLines As Integer
-        Dim NumMagnitudeCircles As Double
+        Dim NumMagnitudeCircles As Integer
         Dim NumOrder As Integer
         Dim NumRadialAxes As Integer
         Dim Order() As Integer
         Dim PD As PlotDataType
         Dim RadialAxesLine As LineGroupsStructure
-        Dim RawDataBins As Double
-        Dim RawDataRadius As Single
-        Dim RawDataWidth As Single
-        Dim ReferenceAngle As Double
+        Dim RawDataBins As Integer
+        Dim RawDataRadius As Double
+        Dim RawDataWidth As Double
+        Dim ReferenceAngle As Integer
         Dim ReferenceCircle As LineGroupsStructure
         Dim ReferenceCircleLabelFont As FontType
         Dim ReferenceCircleLabelFormat As NumberFormatType
         Dim ReferenceCircleLabelRadiusAdd As Double
         Dim ReferenceCircleMajorTickmarkFormat As TickmarkFormatType
         Dim ReferenceCircleMinorTickmarkFormat As TickmarkFormatType
-        Dim ReferenceCircleNumMajorTicks As Double
+        Dim ReferenceCircleNumMajorTicks As Integer
         Dim ReferenceCircleNumMinorTicks As Integer
         Dim ReferenceCircleRadius As Double
-        Dim RosePetalWidth As Single
+        Dim RosePetalWidth As Double
         Dim ShowAlternateBinFill As Boolean
         Dim ShowInteriorObjectsBorders As Boolean
         Dim ShowInteriorObjectsFills As Boolean
@@ -1094,6 +1361,59 @@ Partial Module ScatterPlots
         Dim ShowReferenceCircleMajorTickmarks As Integer
         Dim ShowReferenceCircleMinorTickmarks As Integer
         Dim Symbols() As SymType
+
+        ''' <summary>
+        ''' Starting values for a rose plot: four axes, the legend, titles, plot data and layout reset,
+        ''' and the circles, lines and labels of the rose drawn once in black. InString is the saved
+        ''' form setting; its values are read by LoadParms.
+        ''' </summary>
+        Friend Sub Initialize(ByVal InString As String)
+            ReDim Axis(3)
+            For i As Integer = 0 To 3
+                Axis(i).Label.Initialize()
+                Axis(i).Ref.Label.Initialize()
+                Axis(i).Scale = 0
+                Axis(i).Slope = 1
+                Axis(i).Color = System.Drawing.Color.Black.ToArgb
+                Axis(i).Width = 1
+            Next
+            ReDim Line(0) : NumLines = 0
+            ReDim ExtraLines(0) : ReDim ExtraLineAddEnds(0) : NumExtraLines = 0
+            ReDim GridLine1(1) : ReDim GridLine2(1)
+            ReDim Order(0) : NumOrder = 0
+            ReDim Symbols(0)
+            Legend.Reset()
+            Labs.Reset()
+            PD.Reset()
+            Meta.Reset()
+            ExtraSymbols.Defaults(0, FENBEFEN.Enums._ObjectNumType.One, FENBEFEN.Enums._ObjectFormatSource.SingleBase, 0, System.Drawing.Color.Black, 100, 0, 140, 80)
+            MagnitudeCircles.Defaults(FENBEFEN.Enums._ObjectNumType.One, FENBEFEN.Enums._LineDirection.Diagonal, 1, System.Drawing.Color.Gray)
+            MagnitudeLine.Defaults(FENBEFEN.Enums._ObjectNumType.One, FENBEFEN.Enums._LineDirection.Diagonal, 1, System.Drawing.Color.Black)
+            RadialAxesLine.Defaults(FENBEFEN.Enums._ObjectNumType.One, FENBEFEN.Enums._LineDirection.Diagonal, 1, System.Drawing.Color.Gray)
+            ReferenceCircle.Defaults(FENBEFEN.Enums._ObjectNumType.One, FENBEFEN.Enums._LineDirection.Diagonal, 1, System.Drawing.Color.Black)
+            InteriorObjectsBorders.Line.Defaults(FENBEFEN.Enums._ObjectNumType.Group, FENBEFEN.Enums._LineDirection.Diagonal, 1, System.Drawing.Color.Black)
+            InteriorObjectsFills.Defaults(FENBEFEN.Enums._ObjectNumType.Group, FENBEFEN.Enums._ObjectFormatSource.Group, System.Drawing.Color.LightBlue, 0)
+            MeanLines.Line.Defaults(FENBEFEN.Enums._ObjectNumType.Group, FENBEFEN.Enums._LineDirection.Diagonal, 2, System.Drawing.Color.Red)
+            AlternateBinFill1.Initialize(System.Drawing.Color.White.ToArgb)
+            AlternateBinFill2.Initialize(System.Drawing.Color.WhiteSmoke.ToArgb)
+            MagnitudeLabelFont.LoadFont(ReportSettings.OutputFont)
+            ReferenceCircleLabelFont.LoadFont(ReportSettings.OutputFont)
+            MagnitudeLabelFormat.Defaults(0)
+            ReferenceCircleLabelFormat.Defaults(0)
+            ReferenceCircleMajorTickmarkFormat.TickFill.Initialize(System.Drawing.Color.Black.ToArgb)
+            ReferenceCircleMinorTickmarkFormat.TickFill.Initialize(System.Drawing.Color.Black.ToArgb)
+            ShowReferenceCircle = 1
+            ShowReferenceCircleLabels = 1
+            ShowMagnitudeCircles = 1
+            ShowMagnitudeLabels = 1
+            ShowMagnitudeLine = 1
+            ReferenceCircleRadius = 1
+            HistogramBasePercent = 0
+        End Sub
+
+        Friend Sub LoadParms(ByVal InString As String)
+            Initialize(InString)
+        End Sub
     End Structure
 
     <Serializable()> Structure ScatterPlotInType
@@ -1126,8 +1446,8 @@ Partial Module ScatterPlots
         Dim BorderWidth As Double
         Dim Fill As FillStructure
         Dim FillTransparency As Double
-        Dim PcntSize As Single
-        Dim Radius As Single
+        Dim PcntSize As Double
+        Dim Radius As Double
         Dim Shape As SymbolShapeType
     End Structure
 
@@ -1137,7 +1457,7 @@ Partial Module ScatterPlots
     End Structure
 
     <Serializable()> Structure SliceValueType
-        Dim Value As Single
+        Dim Value As Double
         Dim ValueType As Integer
     End Structure
 
@@ -1151,21 +1471,31 @@ Partial Module ScatterPlots
         Dim Deming As Regression.DemingRegType
         Dim DontChangeModel As Integer
         Dim EditInteractive As Integer
+        Dim Eff1 As Double
+        Dim Eff2 As Double
         Dim Formtype As Integer
+        Dim Fut1 As Double
+        Dim Fut2 As Double
         Dim GraphicsInitType As Integer
         Dim GroupName() As String
         Dim Grp1Name() As String
         Dim Grp2Name() As String
+        Dim GS() As Double
         Dim GSParms As GSParmsType
         Dim IndPlots As Integer
+        Dim Info As Double
         Dim Labels As LabelSubstitutesType
+        Dim Look As Integer
         Dim M As Double
         Dim MetaFileName As String
+        Dim N As Double
+        Dim N1 As Double
+        Dim N2 As Double
         Dim NoInt As Integer
-        Dim NumGroups As Double
+        Dim NumGroups As Integer
         Dim NumGrp1s As Double
-        Dim NumGrp2s As Double
-        Dim NumRows As Double
+        Dim NumGrp2s As Integer
+        Dim NumRows As Integer
         Dim OutMsg As String
         Dim Overlay As Integer
         Dim OverrideLinReg As Integer
@@ -1178,16 +1508,18 @@ Partial Module ScatterPlots
         Dim VariableLabels As Integer
         Dim XGridValues As String
         Dim YErrorInputType As FENBEFEN.Enums._UserErrorInputType
+        Dim ZType As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As SpInParmsType = Me
-            If CG IsNot Nothing Then c.CG = CType(CG.Clone, FitModels.CFGroupType())
-            If GroupName IsNot Nothing Then c.GroupName = CType(GroupName.Clone, String())
-            If Grp1Name IsNot Nothing Then c.Grp1Name = CType(Grp1Name.Clone, String())
-            If Grp2Name IsNot Nothing Then c.Grp2Name = CType(Grp2Name.Clone, String())
-            c.GSParms = CType(GSParms.Clone, GSParmsType)
-            c.Labels = CType(Labels.Clone, LabelSubstitutesType)
-            Return c
+            Dim cloned As SpInParmsType = Me
+            If CG IsNot Nothing Then cloned.CG = CType(CG.Clone, FitModels.CFGroupType())
+            If GroupName IsNot Nothing Then cloned.GroupName = CType(GroupName.Clone, String())
+            If Grp1Name IsNot Nothing Then cloned.Grp1Name = CType(Grp1Name.Clone, String())
+            If Grp2Name IsNot Nothing Then cloned.Grp2Name = CType(Grp2Name.Clone, String())
+            If GS IsNot Nothing Then cloned.GS = CType(GS.Clone, Double())
+            cloned.GSParms = CType(GSParms.Clone, GSParmsType)
+            cloned.Labels = CType(Labels.Clone, LabelSubstitutesType)
+            Return cloned
         End Function
     End Structure
 
@@ -1202,26 +1534,49 @@ Partial Module ScatterPlots
     End Structure
 
     <Serializable()> Structure SymbolGroupsStructure : Implements ICloneable
+        Dim Active As Integer
+        Dim FormatSource As FENBEFEN.Enums._ObjectFormatSource
         Dim Group() As SymbolStructure
         Dim NumRefs As Integer
         Dim Ref() As SymbolRefType
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As SymbolGroupsStructure = Me
+            Dim cloned As SymbolGroupsStructure = Me
             If Group IsNot Nothing Then
-                c.Group = CType(Group.Clone, SymbolStructure())
-                For i As Integer = 0 To Group.Length - 1
-                    c.Group(i) = CType(Group(i).Clone, SymbolStructure)
+                cloned.Group = CType(Group.Clone, SymbolStructure())
+                For index As Integer = 0 To Group.Length - 1
+                    cloned.Group(index) = CType(Group(index).Clone, SymbolStructure)
                 Next
             End If
-            If Ref IsNot Nothing Then c.Ref = CType(Ref.Clone, SymbolRefType())
-            Return c
+            If Ref IsNot Nothing Then cloned.Ref = CType(Ref.Clone, SymbolRefType())
+            Return cloned
         End Function
 
         Friend Function Serialize() As String
             Dim d As String = ReportSettings.FieldDelimiter
-            Return NumRefs.ToString
+            Return Active.ToString & d & _
+                CInt(FormatSource).ToString & d & _
+                NumRefs.ToString
         End Function
+
+        ''' <summary>
+        ''' One symbol per group (a single one for _ObjectNumType.One) of shape shapeValue and color
+        ''' fillColor, sized sizePercent, with no reference points.
+        ''' </summary>
+        Friend Sub Defaults(ByVal isActive As Integer, ByVal numType As FENBEFEN.Enums._ObjectNumType, ByVal source As FENBEFEN.Enums._ObjectFormatSource, ByVal shapeValue As Integer, ByVal fillColor As System.Drawing.Color, ByVal sizePercent As Integer, ByVal fillTransparency As Integer, ByVal radiusValue As Integer, ByVal borderPercent As Integer)
+            Active = isActive
+            FormatSource = source
+            ReDim Group(If(numType = FENBEFEN.Enums._ObjectNumType.One, 0, ReportSettings.MaxAvailableSymbols))
+            For i As Integer = 0 To Group.Length - 1
+                Group(i).Initialize(shapeValue, fillColor)
+                Group(i).PcntSize = sizePercent
+                Group(i).FillTransparency = fillTransparency
+                Group(i).Radius = radiusValue / 100.0
+                Group(i).BorderWidth = borderPercent / 100.0
+            Next
+            NumRefs = 0
+            ReDim Ref(0)
+        End Sub
     End Structure
 
     <Serializable()> Structure SymbolRefType
@@ -1243,15 +1598,27 @@ Partial Module ScatterPlots
         Dim BorderWidth As Double
         Dim Fill As FillStructure
         Dim FillTransparency As Double
-        Dim PcntSize As Double
+        Dim PcntSize As Integer
         Dim Radius As Double
         Dim Shape As SymbolShapeType
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As SymbolStructure = Me
-            c.Fill = CType(Fill.Clone, FillStructure)
-            Return c
+            Dim cloned As SymbolStructure = Me
+            cloned.Fill = CType(Fill.Clone, FillStructure)
+            Return cloned
         End Function
+
+        Friend Sub Initialize(ByVal shapeValue As Integer, ByVal fillColor As System.Drawing.Color)
+            Shape.Value = shapeValue
+            Shape.Text = ""
+            Fill.Initialize(fillColor.ToArgb)
+            FillTransparency = 0
+            BorderColor = System.Drawing.Color.Black
+            BorderColorTransparency = 0
+            BorderWidth = 1
+            PcntSize = 100
+            Radius = 4
+        End Sub
     End Structure
 
     <Serializable()> Structure SymType
@@ -1268,8 +1635,8 @@ Partial Module ScatterPlots
         Dim Font As FontType
         Dim HortAlign() As Integer
         Dim LayType As Integer
-        Dim MarginAbove() As Double
-        Dim MarginBelow() As Double
+        Dim MarginAbove() As Integer
+        Dim MarginBelow() As Integer
         Dim Rotation() As Integer
         Dim Text As String
         Dim Transparency As Double
@@ -1277,15 +1644,15 @@ Partial Module ScatterPlots
         Dim VertPosition() As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As TextLineStructure = Me
-            c.Font = CType(Font.Clone, FontType)
-            If HortAlign IsNot Nothing Then c.HortAlign = CType(HortAlign.Clone, Integer())
-            If MarginAbove IsNot Nothing Then c.MarginAbove = CType(MarginAbove.Clone, Double())
-            If MarginBelow IsNot Nothing Then c.MarginBelow = CType(MarginBelow.Clone, Double())
-            If Rotation IsNot Nothing Then c.Rotation = CType(Rotation.Clone, Integer())
-            If VertAlign IsNot Nothing Then c.VertAlign = CType(VertAlign.Clone, Integer())
-            If VertPosition IsNot Nothing Then c.VertPosition = CType(VertPosition.Clone, Integer())
-            Return c
+            Dim cloned As TextLineStructure = Me
+            cloned.Font = CType(Font.Clone, FontType)
+            If HortAlign IsNot Nothing Then cloned.HortAlign = CType(HortAlign.Clone, Integer())
+            If MarginAbove IsNot Nothing Then cloned.MarginAbove = CType(MarginAbove.Clone, Integer())
+            If MarginBelow IsNot Nothing Then cloned.MarginBelow = CType(MarginBelow.Clone, Integer())
+            If Rotation IsNot Nothing Then cloned.Rotation = CType(Rotation.Clone, Integer())
+            If VertAlign IsNot Nothing Then cloned.VertAlign = CType(VertAlign.Clone, Integer())
+            If VertPosition IsNot Nothing Then cloned.VertPosition = CType(VertPosition.Clone, Integer())
+            Return cloned
         End Function
 
         Friend Function Serialize() As String
@@ -1296,11 +1663,65 @@ Partial Module ScatterPlots
                 Text & d & _
                 Transparency.ToString
         End Function
+
+        ''' <summary>Highest layout index; the per-layout arrays are indexed by LayType.</summary>
+        Friend Const MaxLayType As Integer = 1
+
+        ''' <summary>
+        ''' Empty black text in the output font, with the per-layout arrays allocated and zeroed.
+        ''' </summary>
+        Friend Sub Initialize()
+            Active = 1
+            Text = ""
+            Color = System.Drawing.Color.Black.ToArgb
+            Transparency = 0
+            LayType = 0
+            Font.LoadFont(ReportSettings.OutputFont)
+            ReDim HortAlign(MaxLayType)
+            ReDim VertAlign(MaxLayType)
+            ReDim VertPosition(MaxLayType)
+            ReDim Rotation(MaxLayType)
+            ReDim MarginAbove(MaxLayType)
+            ReDim MarginBelow(MaxLayType)
+            Rotation(1) = 90
+        End Sub
+
+        Friend Sub Init()
+            Initialize()
+        End Sub
+
+        Private Sub SetText(ByVal layout As Integer, ByVal value As String)
+            If HortAlign Is Nothing Then Initialize()
+            LayType = layout
+            Text = value
+        End Sub
+
+        Friend Sub Defaults_Text(ByVal layout As Integer, ByVal value As String)
+            SetText(layout, value)
+        End Sub
+
+        Friend Sub Defaults_Title(ByVal layout As Integer, ByVal value As String)
+            SetText(layout, value)
+        End Sub
+
+        Friend Sub Defaults_Label(ByVal layout As Integer, ByVal value As String)
+            SetText(layout, value)
+        End Sub
+
+        Friend Sub Defaults_RefLabel(ByVal layout As Integer, ByVal value As String)
+            SetText(layout, value)
+            HortAlign(layout) = 1
+        End Sub
+
+        Friend Sub Defaults_Font(ByVal fontSize As Integer)
+            If HortAlign Is Nothing Then Initialize()
+            Font.Size = fontSize
+        End Sub
     End Structure
 
     <Serializable()> Structure TickmarkFormatType
         Dim FillSource As Double
-        Dim Length As Single
+        Dim Length As Double
         Dim Position As Integer
         Dim TickFill As FillStructure
         Dim Transparency As Double
@@ -1308,28 +1729,55 @@ Partial Module ScatterPlots
     End Structure
 
     <Serializable()> Structure TitlesStructure : Implements ICloneable
-        Dim Comments() As Double
+        Dim Comments() As TextLineStructure
         Dim DataPoint As TextLineStructure
         Dim NumComments As Integer
-        Dim Title1 As TextLineStructure
-        Dim Title2 As TextLineStructure
+        Dim Title1() As TextLineStructure
+        Dim Title2() As TextLineStructure
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim c As TitlesStructure = Me
-            If Comments IsNot Nothing Then c.Comments = CType(Comments.Clone, Double())
-            c.DataPoint = CType(DataPoint.Clone, TextLineStructure)
-            c.Title1 = CType(Title1.Clone, TextLineStructure)
-            c.Title2 = CType(Title2.Clone, TextLineStructure)
-            Return c
+            Dim cloned As TitlesStructure = Me
+            If Comments IsNot Nothing Then
+                cloned.Comments = CType(Comments.Clone, TextLineStructure())
+                For index As Integer = 0 To Comments.Length - 1
+                    cloned.Comments(index) = CType(Comments(index).Clone, TextLineStructure)
+                Next
+            End If
+            cloned.DataPoint = CType(DataPoint.Clone, TextLineStructure)
+            If Title1 IsNot Nothing Then
+                cloned.Title1 = CType(Title1.Clone, TextLineStructure())
+                For index As Integer = 0 To Title1.Length - 1
+                    cloned.Title1(index) = CType(Title1(index).Clone, TextLineStructure)
+                Next
+            End If
+            If Title2 IsNot Nothing Then
+                cloned.Title2 = CType(Title2.Clone, TextLineStructure())
+                For index As Integer = 0 To Title2.Length - 1
+                    cloned.Title2(index) = CType(Title2(index).Clone, TextLineStructure)
+                Next
+            End If
+            Return cloned
         End Function
 
         Friend Function Serialize() As String
             Dim d As String = ReportSettings.FieldDelimiter
             Return DataPoint.Serialize & d & _
-                NumComments.ToString & d & _
-                Title1.Serialize & d & _
-                Title2.Serialize
+                NumComments.ToString
         End Function
+
+        ''' <summary>Empty titles for the four axes, the data point label and no comments.</summary>
+        Friend Sub Reset()
+            ReDim Title1(3)
+            ReDim Title2(3)
+            For i As Integer = 0 To 3
+                Title1(i).Initialize()
+                Title2(i).Initialize()
+            Next
+            DataPoint.Initialize()
+            NumComments = 0
+            ReDim Comments(0)
+            Comments(0).Initialize()
+        End Sub
     End Structure
 
 End Module
