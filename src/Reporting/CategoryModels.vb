@@ -314,8 +314,8 @@ Partial Module CategoryModels
     End Structure
 
     <Serializable()> Structure IntervalOptionType
-        Dim Active As Double
-        Dim CI As Double
+        Dim Active As Integer
+        Dim CI As ConfidenceLimits.ConLimType
     End Structure
 
     <Serializable()> Structure ItemGroupType
@@ -524,7 +524,7 @@ Partial Module CategoryModels
         Dim LogLike As Double
         Dim Name As String
         Dim NameCase As String
-        Dim NumDF As Double
+        Dim NumDF As Integer
         Dim NumSubTerms As Integer
         Dim NumVars As Integer
         Dim Order As Integer
@@ -569,12 +569,12 @@ Partial Module CategoryModels
         Dim DiffStatistic1 As Double
         Dim DiffStatistic2 As Double
         Dim DiffStatistic3 As Double
-        Dim OddsLimit1 As Double
-        Dim OddsLimit2 As Double
-        Dim OddsLimit3 As Double
-        Dim OddsLimit4 As Double
+        Dim OddsLimit1 As ConfidenceLimits.ConLimType
+        Dim OddsLimit2 As ConfidenceLimits.ConLimType
+        Dim OddsLimit3 As ConfidenceLimits.ConLimType
+        Dim OddsLimit4 As ConfidenceLimits.ConLimType
         Dim OddsRatio As Double
-        Dim OddsRatioLimit As Double
+        Dim OddsRatioLimit As ConfidenceLimits.ConLimType
         Dim OddsRatioLower As Double
         Dim OddsRatioUpper As Double
         Dim Proportion1 As Integer
@@ -586,18 +586,18 @@ Partial Module CategoryModels
     End Structure
 
     <Serializable()> Structure RatioEstimatesType
-        Dim EQIIatXVal As Double
-        Dim EQIIIatXVal As Double
+        Dim EQIIatXVal As ConfidenceLimits.ConLimType
+        Dim EQIIIatXVal As ConfidenceLimits.ConLimType
         Dim GeoMeanRatio As Double
         Dim GeoMeanRatioLower As Double
         Dim GeoMeanRatioUpper As Double
-        Dim meanXVal As Double
-        Dim meanYVal As Double
+        Dim meanXVal As ConfidenceLimits.ConLimType
+        Dim meanYVal As ConfidenceLimits.ConLimType
         Dim SlopeRatio As Double
         Dim SlopeRatioLower As Double
         Dim SlopeRatioUpper As Double
-        Dim varianceX As Double
-        Dim varianceY As Double
+        Dim varianceX As ConfidenceLimits.ConLimType
+        Dim varianceY As ConfidenceLimits.ConLimType
     End Structure
 
     <Serializable()> Structure RatioPairType
@@ -621,7 +621,7 @@ Partial Module CategoryModels
         Dim Adj As Double
         Dim aij As Double
         Dim AliasDefn As Integer
-        Dim Alpha As String
+        Dim Alpha As Double
         Dim AlphaLabel As String
         Dim AlphaText As String
         Dim AlphaWarning As Integer
@@ -700,7 +700,7 @@ Partial Module CategoryModels
         Dim CellC As Double
         Dim CellD As Double
         Dim cf3d9a3f7b58891876597ebc9b482335f As Integer
-        Dim Ch2Lev As Double
+        Dim Ch2Lev As ConfidenceLimits.ConLimType
         Dim CIDiffObandTwoClrs As Double
         Dim cij As Double
         Dim cmax As Double
@@ -929,13 +929,13 @@ Partial Module CategoryModels
         Dim df As Double
         Dim DifferenceInterval As Double
         Dim DiffFormat As String
-        Dim DiffLimit1 As Double
-        Dim DiffLimit2 As Double
-        Dim DiffLimit3 As Double
-        Dim DiffLimit4 As Double
-        Dim DiffLimit5 As Double
-        Dim DiffLimit6 As Double
-        Dim DiffLimit7 As Double
+        Dim DiffLimit1 As ConfidenceLimits.ConLimType
+        Dim DiffLimit2 As ConfidenceLimits.ConLimType
+        Dim DiffLimit3 As ConfidenceLimits.ConLimType
+        Dim DiffLimit4 As ConfidenceLimits.ConLimType
+        Dim DiffLimit5 As ConfidenceLimits.ConLimType
+        Dim DiffLimit6 As ConfidenceLimits.ConLimType
+        Dim DiffLimit7 As ConfidenceLimits.ConLimType
         Dim DiffLowerBound As Double
         Dim DiffMargin As Double
         Dim DiffPrimary As IntervalOptionType
@@ -955,7 +955,7 @@ Partial Module CategoryModels
         Dim DoTwoByTwoColTable1b As Integer
         Dim DoTwoByTwoRowTable1 As Integer
         Dim DoTwoByTwoRowTable1b As Integer
-        Dim DR As Double
+        Dim DR As ConfidenceLimits.ConLimType
         Dim EffectiveAlpha As Double
         Dim EqualClrs As Double
         Dim equalv As Integer
@@ -1040,7 +1040,7 @@ Partial Module CategoryModels
         Dim GroupVar2 As Double
         Dim GroupVar2Unquoted As Double
         Dim GroupVarName As String
-        Dim GVR As Double
+        Dim GVR As ConfidenceLimits.ConLimType
         Dim H22NN11 As TailProbabilityType
         Dim H2NN11 As TailProbabilityType
         Dim HasFreqVar As Integer
@@ -1069,7 +1069,7 @@ Partial Module CategoryModels
         Dim LocationDiffCI As Double
         Dim MaxHypotheses As Integer
         Dim MaxSum As String
-        Dim MD As Double
+        Dim MD As ConfidenceLimits.ConLimType
         Dim Mean1 As Double
         Dim Mean2 As Double
         Dim MeanDiffAltCIClrs As Double
@@ -1080,10 +1080,10 @@ Partial Module CategoryModels
         Dim MeanSD1 As Integer
         Dim MeanSD2 As Integer
         Dim MeasurementName As String
-        Dim med1 As Double
-        Dim med2 As Double
-        Dim MedDiff As Double
-        Dim MedSRankedDiff As Double
+        Dim med1 As ConfidenceLimits.ConLimType
+        Dim med2 As ConfidenceLimits.ConLimType
+        Dim MedDiff As ConfidenceLimits.ConLimType
+        Dim MedSRankedDiff As ConfidenceLimits.ConLimType
         Dim mi As Double
         Dim Mode0Setting167 As Integer
         Dim Mode0Setting168 As Integer
@@ -1121,8 +1121,8 @@ Partial Module CategoryModels
         Dim NumDiff As Integer
         Dim Numerator1 As Double
         Dim Numerator2 As Double
-        Dim OddsLimitA As Double
-        Dim OddsLimitB As Double
+        Dim OddsLimitA As ConfidenceLimits.ConLimType
+        Dim OddsLimitB As ConfidenceLimits.ConLimType
         Dim OddsMargin As Double
         Dim OddsRatio As Double
         Dim OddsTest1 As Double
@@ -1140,7 +1140,7 @@ Partial Module CategoryModels
         Dim p1hatno As Double
         Dim P2 As Double
         Dim p21 As Double
-        Dim P2Mess As String
+        Dim P2Mess As Double
         Dim P2MessFoot As Double
         Dim p2mi As Double
         Dim P2T As RatioEstimatesType
@@ -1204,14 +1204,14 @@ Partial Module CategoryModels
         Dim Q As Double
         Dim QuaternaryStage As SectionVariable.P2ScoreType
         Dim RankDiff As IntervalOptionType
-        Dim Rate1 As Double
-        Dim Rate2 As Double
+        Dim Rate1 As ConfidenceLimits.ConLimType
+        Dim Rate2 As ConfidenceLimits.ConLimType
         Dim RatioFormat As String
-        Dim RatioLimit1 As Double
-        Dim RatioLimit2 As Double
-        Dim RatioLimit3 As Double
-        Dim RatioLimit4 As Double
-        Dim RatioLimit5 As Double
+        Dim RatioLimit1 As ConfidenceLimits.ConLimType
+        Dim RatioLimit2 As ConfidenceLimits.ConLimType
+        Dim RatioLimit3 As ConfidenceLimits.ConLimType
+        Dim RatioLimit4 As ConfidenceLimits.ConLimType
+        Dim RatioLimit5 As ConfidenceLimits.ConLimType
         Dim RatioLowerBound As Double
         Dim RatioMargin As Double
         Dim RatioPrimary As IntervalOptionType
@@ -1415,9 +1415,9 @@ Partial Module CategoryModels
         Dim RowTitle As String
         Dim RowTotal1 As Double
         Dim RowTotal2 As Double
-        Dim RR As Double
-        Dim RRate As Double
-        Dim Ruler As Double
+        Dim RR As ConfidenceLimits.ConLimType
+        Dim RRate As ConfidenceLimits.ConLimType
+        Dim Ruler As ReportTypes.RulerType
         Dim S1 As Double
         Dim S2 As Double
         Dim SampleLabel As String
@@ -1664,7 +1664,7 @@ Partial Module CategoryModels
         Dim ShowMarginal As Integer
         Dim ShowOddsLimits As Double
         Dim ShowOddsRatios As Double
-        Dim ShowOtherLimits As Double
+        Dim ShowOtherLimits As Integer
         Dim ShowPearson As Integer
         Dim ShowPercent As Integer
         Dim ShowProportions As Integer
@@ -1679,8 +1679,8 @@ Partial Module CategoryModels
         Dim ShowVariants As Integer
         Dim SigDigits As Integer
         Dim SizeLabel As String
-        Dim Slope1 As Double
-        Dim Slope2 As Double
+        Dim Slope1 As ConfidenceLimits.ConLimType
+        Dim Slope2 As ConfidenceLimits.ConLimType
         Dim sm1 As Double
         Dim SpecifiedNames As String
         Dim ST2 As Double

@@ -128,9 +128,9 @@ Partial Module ChartTypes
         Dim HRCLL(,) As Double
         Dim HRCLU(,) As Double
         Dim HRV(,) As Double
-        Dim Kernel As Double
-        Dim LFailureTime As Double
-        Dim LHazardRate As Double
+        Dim Kernel As Integer
+        Dim LFailureTime As DistTitleType
+        Dim LHazardRate As DistTitleType
         Dim LPP As LinePlotParmsType
         Dim MaxColUsed As Integer
         Dim MaxHazardRate As Double
@@ -289,7 +289,7 @@ Partial Module ChartTypes
         Dim REWMAmax As Double
         Dim REWMAmin As Double
         Dim RowStart As Integer
-        Dim RowStop As Double
+        Dim RowStop As Integer
         Dim rowvarskip As Integer
         Dim rsigma() As Double
         Dim sbarLow() As Double
@@ -333,12 +333,12 @@ Partial Module ChartTypes
     End Structure
 
     <Serializable()> Structure QCXbarParmsType
-        Dim arbar() As Integer
+        Dim arbar() As Double
         Dim axbar() As Double
         Dim bin(,) As LimitsType
         Dim bincount(,) As Double
-        Dim brbar() As Integer
-        Dim bxbar() As Integer
+        Dim brbar() As Double
+        Dim bxbar() As Double
         Dim CalcRows As RowRangeType
         Dim capcount() As Double
         Dim ChartRows As RowRangeType
@@ -435,7 +435,7 @@ Partial Module ChartTypes
         Dim REWMAmax As Double
         Dim REWMAmin As Double
         Dim RowStart As Integer
-        Dim RowStop As Double
+        Dim RowStop As Integer
         Dim rowvarskip As Integer
         Dim rsigma() As Double
         Dim RSpecType As Integer

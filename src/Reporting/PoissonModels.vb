@@ -121,7 +121,7 @@ Partial Public NotInheritable Class PoissonModels
         Dim Probabilities() As Double
         Dim ProbabilityCount As Integer
         Dim RangeValue As Double
-        Dim RankMethod As Double
+        Dim RankMethod As Integer
         Dim RankOption As Integer
         Dim RegressionDirection As Integer
         Dim RegressionType As Integer
@@ -221,8 +221,8 @@ Partial Public NotInheritable Class PoissonModels
         Dim Labels() As Double
         Dim LowerLimits() As Double
         Dim Means() As Double
-        Dim PrimaryCluster As Double
-        Dim SecondaryCluster As Double
+        Dim PrimaryCluster As BinClusType
+        Dim SecondaryCluster As BinClusType
         Dim StdErrors() As Double
         Dim UpperLimits() As Double
         Dim Variances() As Double
@@ -623,7 +623,7 @@ Partial Public NotInheritable Class PoissonModels
         Dim CAlpha As Integer
         Dim CAlphaStr As String
         Dim CircleRefPosition As Double
-        Dim ClockWise As Double
+        Dim ClockWise As Integer
         Dim DataType As Integer
         Dim Deg0 As Double
         Dim Deg360 As Double
@@ -759,7 +759,7 @@ Partial Public NotInheritable Class PoissonModels
     End Structure
 
     <Serializable()> Public Structure WeibullGroupType : Implements ICloneable
-        Dim CensorType As Integer
+        Dim CensorType As String
         Dim Label As String
         Dim LogLikelihood As Double
         Dim MeanCensorTime As Double

@@ -480,13 +480,13 @@ Partial Module ScatterPlots
     <Serializable()> Structure LegendEntryType
         Dim Height As Double
         Dim HortSymbol As Double
-        Dim HortText As Double
+        Dim HortText As Integer
         Dim MaxHeight As Double
         Dim MaxTitleHeight As Integer
         Dim SymbolSpace As Integer
         Dim TitleHeight As Double
         Dim TitleWidth As Double
-        Dim Vert As Double
+        Dim Vert As Integer
         Dim VerticalSpace As Double
         Dim WidthEntry As Double
         Dim WidthSymbol As Double
@@ -588,7 +588,7 @@ Partial Module ScatterPlots
         Dim SLabUseActualSymSize As Integer
         Dim SpacingAfter As Integer
         Dim SpacingBefore As Integer
-        Dim THeightTitle As Double
+        Dim THeightTitle As Integer
         Dim TLab() As LegendLabelType
         Dim TLabColorSource As Integer
         Dim TLabWidthSource As Integer
@@ -1057,7 +1057,7 @@ Partial Module ScatterPlots
         Dim NumLines As Integer
         Dim NumOrder As Integer
         Dim Order() As Integer
-        Dim PD As PlotDataType
+        Dim PD As PiePlotDataType
         Dim SliceBorder As ActiveLineStructure
         Dim SliceFill As FillGroupsStructure
         Dim SliceOffset As SliceValuesType
@@ -1066,13 +1066,30 @@ Partial Module ScatterPlots
     End Structure
 
     <Serializable()> Structure PiePlotDataType
+        Dim BackgroundFill As FillGroupsStructure
+        Dim BackgroundFrame As LineGroupsStructure
+        Dim BackgroundFrameAddEnds As LineAddEndsType
+        Dim BackgroundTransparency As Double
+        Dim DataHeight As Integer
+        Dim DataWidth As Integer
         Dim iGridLine1() As Integer
         Dim iGridLine2() As Integer
+        Dim InteriorFill As FillGroupsStructure
+        Dim InteriorTransparency As Double
         Dim iX As Integer
         Dim iY As Integer
         Dim LogScale() As Double
         Dim Margin() As Double
+        Dim N As Integer
+        Dim NumGroups As Integer
         Dim Orientation As Double
+        Dim ShowBackgroundFill As Boolean
+        Dim ShowBackgroundFrame As Boolean
+        Dim ShowInteriorFill As Boolean
+        Dim ShowSliceBorder As Boolean
+        Dim ShowSliceFill As Boolean
+        Dim SliceDirection As Double
+        Dim StartAngle As Integer
     End Structure
 
     <Serializable()> Structure PlotArrayType : Implements ICloneable
@@ -1130,10 +1147,6 @@ Partial Module ScatterPlots
         Dim ShowBackgroundFill As Integer
         Dim ShowBackgroundFrame As Integer
         Dim ShowInteriorFill As Integer
-        Dim ShowSliceBorder As Boolean
-        Dim ShowSliceFill As Boolean
-        Dim SliceDirection As Double
-        Dim StartAngle As Integer
         Dim XAxisSet As Integer
         Dim XMax As Double
         Dim XMin As Double
@@ -1176,10 +1189,6 @@ Partial Module ScatterPlots
                 ShowBackgroundFill.ToString & d & _
                 ShowBackgroundFrame.ToString & d & _
                 ShowInteriorFill.ToString & d & _
-                ShowSliceBorder.ToString & d & _
-                ShowSliceFill.ToString & d & _
-                SliceDirection.ToString & d & _
-                StartAngle.ToString & d & _
                 XAxisSet.ToString & d & _
                 XMax.ToString & d & _
                 XMin.ToString & d & _
