@@ -849,6 +849,8 @@ Partial Module ScatterPlots
     End Structure
 
     <Serializable()> Structure LineType : Implements ICloneable
+        Dim Active As Integer
+        Dim Line As LineGroupsStructure
         Dim X0 As Integer
         Dim X1 As Integer
         Dim Y0 As Integer
@@ -856,12 +858,14 @@ Partial Module ScatterPlots
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
             Dim cloned As LineType = Me
+            cloned.Line = CType(Line.Clone, LineGroupsStructure)
             Return cloned
         End Function
 
         Friend Function Serialize() As String
             Dim d As String = ReportSettings.FieldDelimiter
-            Return X0.ToString & d & _
+            Return Active.ToString & d & _
+                X0.ToString & d & _
                 X1.ToString & d & _
                 Y0.ToString & d & _
                 Y1.ToString
@@ -1108,6 +1112,7 @@ Partial Module ScatterPlots
         Dim X As Double
         Dim XYData() As Double
         Dim Y As Double
+        Dim YScaled As Double
         Dim Z As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
