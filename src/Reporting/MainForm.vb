@@ -1,9 +1,10 @@
 Namespace Reporting
 ''' <summary>
-''' The main data window: the data sheet that the analyses read.
+''' The main data window as the startup form and My.Forms.MainForm name it; FENBEFEN.GridForm holds
+''' all of it.
 ''' </summary>
 Public Class MainForm
-    Inherits Form
+    Inherits FENBEFEN.GridForm
 
 End Class
 End Namespace
