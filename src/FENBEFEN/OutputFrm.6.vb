@@ -8,12 +8,6 @@ Namespace FENBEFEN
 Partial Public NotInheritable Class OutputFrm
     Inherits Form
 
-#Region " Right-Click Menus "
-    Public WithEvents RecentList As System.Windows.Forms.ContextMenuStrip
-    Public WithEvents FavoritesList As System.Windows.Forms.ContextMenuStrip
-    Public WithEvents CurrentsList As System.Windows.Forms.ContextMenuStrip
-#End Region
-
     Private Sub OnFormLoad(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Undo stays off while the document and saved settings are applied, so none of the setup
         ' becomes an undo step; it is turned back on near the end of this method.

@@ -5,15 +5,6 @@ Namespace FENBEFEN
 Partial Public NotInheritable Class PassForm
     Inherits Form
 
-    Public Property Menu_Help_PASSHomeHelp As ToolStripMenuItem
-    Public Property Menu_Help_PurchaseInfo As ToolStripMenuItem
-    Public Property Menu_Window_PASSHome As ToolStripMenuItem
-    Public Property Menu_Help_DemoVideo As ToolStripMenuItem
-    Public Property Menu_Help_FeaturesVideo As ToolStripMenuItem
-
-    Public Property RecentList As ContextMenuStrip
-    Public Property FavoritesList As ContextMenuStrip
-
     Private Sub HandleFormLoad(d As Object, e As EventArgs) Handles MyBase.Load
         Me.SuspendLayout()
         Dim Setting As SettingsState
