@@ -28,22 +28,22 @@ Partial Public NotInheritable Class OutputFrm
     ''' </summary>
     Private Sub OnSplitterMoved(ByVal d1 As Object, ByVal e1 As SplitterEventArgs)
         If _isInitialized Then
-            With get_PreviewButton()
-                If .Left < get_StatusLabel().Right + 5 Then
+            With PreviewButton
+                If .Left < StatusLabel.Right + 5 Then
                     .Visible = False
                 Else
                     .Visible = True
                 End If
             End With
-            With get_OkButton()
-                If .Left < get_StatusLabel().Right + 5 Then
+            With OkButton
+                If .Left < StatusLabel.Right + 5 Then
                     .Visible = False
                 Else
                     .Visible = True
                 End If
             End With
-            With get_NextButton()
-                If .Left < get_StatusLabel().Right + 5 Then
+            With NextButton
+                If .Left < StatusLabel.Right + 5 Then
                     .Visible = False
                 Else
                     .Visible = True
@@ -53,10 +53,10 @@ Partial Public NotInheritable Class OutputFrm
     End Sub
 
     Private Sub WireButtonClicks()
-        AddHandler get_ZoomMenuItem().Click, AddressOf OnContextMenuItemClick
-        AddHandler get_HelpMenuItem().Click, AddressOf OnContextMenuItemClick
-        AddHandler get_FitWidthMenuItem().Click, AddressOf OnContextMenuItemClick
-        AddHandler get_FitPageMenuItem().Click, AddressOf OnContextMenuItemClick
+        AddHandler ZoomMenuItem.Click, AddressOf OnContextMenuItemClick
+        AddHandler HelpMenuItem.Click, AddressOf OnContextMenuItemClick
+        AddHandler FitWidthMenuItem.Click, AddressOf OnContextMenuItemClick
+        AddHandler FitPageMenuItem.Click, AddressOf OnContextMenuItemClick
         AddHandler GetMenuItem145().Click, AddressOf OnContextMenuItemClick
         AddHandler GetMenuItem156().Click, AddressOf OnContextMenuItemClick
     End Sub
@@ -67,7 +67,7 @@ Partial Public NotInheritable Class OutputFrm
         textControl1.Focus()
         ' The node's Tag holds the text position of its target, the same value InputPositionEvents
         ' compares with DocumentTarget.Start.
-        Dim NodePosition As Integer = CInt(get_NavigationTree().SelectedNode.Tag)
+        Dim NodePosition As Integer = CInt(NavigationTree.SelectedNode.Tag)
         textControl1.InputPosition = New TXTextControl.InputPosition(NodePosition - 1)
         Dim CurrentLine As Integer = textControl1.InputPosition.Line
         ' Lines is 1-based here. A target inside the first line starts the selection at 0.
@@ -84,13 +84,13 @@ Partial Public NotInheritable Class OutputFrm
         End If
         ' Name(1) is the second character. A 1 there marks a top-level node, anything else a
         ' child.
-        If Val(get_NavigationTree().SelectedNode.Name(1)) = 1 Then
+        If Val(NavigationTree.SelectedNode.Name(1)) = 1 Then
             ' The selection ends where the line of the next node's target begins, or at the end of
             ' the document for the last top-level node.
-            If get_NavigationTree().Nodes.Count - 1 = get_NavigationTree().SelectedNode.Index Then
+            If NavigationTree.Nodes.Count - 1 = NavigationTree.SelectedNode.Index Then
                 SelEnd = textControl1.Lines(textControl1.Lines.Count).Start + textControl1.Lines(textControl1.Lines.Count).Length
             Else
-                textControl1.InputPosition = New TXTextControl.InputPosition(CInt(get_NavigationTree().Nodes(get_NavigationTree().SelectedNode.Index + 1).Tag) - 1)
+                textControl1.InputPosition = New TXTextControl.InputPosition(CInt(NavigationTree.Nodes(NavigationTree.SelectedNode.Index + 1).Tag) - 1)
                 CurrentLine = textControl1.InputPosition.Line
                 While textControl1.InputPosition.Line = CurrentLine
                     CurrentLine = textControl1.InputPosition.Line
@@ -98,11 +98,11 @@ Partial Public NotInheritable Class OutputFrm
                 End While
                 SelEnd = textControl1.InputPosition.TextPosition + 1
             End If
-        ElseIf get_NavigationTree().SelectedNode.Parent.Nodes.Count - 1 = get_NavigationTree().SelectedNode.Index Then
-            If get_NavigationTree().Nodes.Count - 1 = get_NavigationTree().SelectedNode.Parent.Index Then
+        ElseIf NavigationTree.SelectedNode.Parent.Nodes.Count - 1 = NavigationTree.SelectedNode.Index Then
+            If NavigationTree.Nodes.Count - 1 = NavigationTree.SelectedNode.Parent.Index Then
                 SelEnd = textControl1.Lines(textControl1.Lines.Count).Start + textControl1.Lines(textControl1.Lines.Count).Length
             Else
-                textControl1.InputPosition = New TXTextControl.InputPosition(CInt(get_NavigationTree().Nodes(get_NavigationTree().SelectedNode.Parent.Index + 1).Tag) - 1)
+                textControl1.InputPosition = New TXTextControl.InputPosition(CInt(NavigationTree.Nodes(NavigationTree.SelectedNode.Parent.Index + 1).Tag) - 1)
                 CurrentLine = textControl1.InputPosition.Line
                 While textControl1.InputPosition.Line = CurrentLine
                     CurrentLine = textControl1.InputPosition.Line
@@ -111,7 +111,7 @@ Partial Public NotInheritable Class OutputFrm
                 SelEnd = textControl1.InputPosition.TextPosition + 1
             End If
         Else
-            textControl1.InputPosition = New TXTextControl.InputPosition(CInt(get_NavigationTree().SelectedNode.Parent.Nodes(get_NavigationTree().SelectedNode.Index + 1).Tag) - 1)
+            textControl1.InputPosition = New TXTextControl.InputPosition(CInt(NavigationTree.SelectedNode.Parent.Nodes(NavigationTree.SelectedNode.Index + 1).Tag) - 1)
             CurrentLine = textControl1.InputPosition.Line
             While textControl1.InputPosition.Line = CurrentLine
                 CurrentLine = textControl1.InputPosition.Line
@@ -141,7 +141,7 @@ Partial Public NotInheritable Class OutputFrm
         UpdateSaveState()
         If ProcNotRunning = True Then
             VerticalScrollEvents()
-            If get_ContentSplitter().Panel1Collapsed = False Then
+            If ContentSplitter.Panel1Collapsed = False Then
                 ' The tree is rebuilt only when target names or their order changed. Edits that
                 ' leave the targets alone keep the tree as it is.
                 TargetChangedFlag = CheckTargetChanged()
@@ -149,9 +149,9 @@ Partial Public NotInheritable Class OutputFrm
                     ' Above 30 pages the rebuild is deferred. Each change restarts RefreshTimer at
                     ' 2 seconds, so a run of edits keeps pushing the rebuild back.
                     If textControl1.Pages > 30 Then
-                        get_RefreshTimer().Dispose()
-                        get_RefreshTimer().Enabled = True
-                        get_RefreshTimer().Interval = 2000
+                        RefreshTimer.Dispose()
+                        RefreshTimer.Enabled = True
+                        RefreshTimer.Interval = 2000
                     Else
                         TreeView_Init()
                     End If
@@ -166,9 +166,9 @@ Partial Public NotInheritable Class OutputFrm
     ''' delaying the tree highlight.
     ''' </summary>
     Private Sub OnDelayedRefreshTick(ByVal d2 As Object, ByVal e2 As System.EventArgs) Handles textControl1.InputPositionChanged
-        get_AutoSaveTimer().Dispose()
-        get_AutoSaveTimer().Enabled = True
-        get_AutoSaveTimer().Interval = 100
+        AutoSaveTimer.Dispose()
+        AutoSaveTimer.Enabled = True
+        AutoSaveTimer.Interval = 100
     End Sub
 
     Private Sub OnPageFormatChanged(ByVal d1 As Object, ByVal e1 As System.EventArgs) Handles textControl1.PageFormatChanged
@@ -178,7 +178,7 @@ Partial Public NotInheritable Class OutputFrm
     End Sub
 
     Private Sub OnImageRightClick(ByVal d3 As Object, ByVal e3 As ImageEventArgs) Handles textControl1.ImageRightClicked
-        Me.get_EditContextMenu().Show(Me, Me.PointToClient(Cursor.Position))
+        Me.EditContextMenu.Show(Me, Me.PointToClient(Cursor.Position))
     End Sub
     Private Sub OnExportImageRequested(ByVal d1 As Object, ByVal e1 As System.EventArgs) Handles textControl1.ImageDoubleClicked
         ExportPageImage()
@@ -201,9 +201,9 @@ Partial Public NotInheritable Class OutputFrm
     ''' scrolling pauses.
     ''' </summary>
     Private Sub OnVerticalScrollTick(ByVal d1 As Object, ByVal e1 As System.EventArgs) Handles textControl1.VScroll
-        get_RefreshTimer2().Dispose()
-        get_RefreshTimer2().Enabled = True
-        get_RefreshTimer2().Interval = 100
+        RefreshTimer2.Dispose()
+        RefreshTimer2.Enabled = True
+        RefreshTimer2.Interval = 100
     End Sub
     ''' <summary>
     ''' Each tick handler does its work once and switches its timer off, so the timer runs again
@@ -211,15 +211,15 @@ Partial Public NotInheritable Class OutputFrm
     ''' </summary>
     Private Sub OnTargetCheckTick(ByVal d5 As Object, ByVal e5 As System.EventArgs)
         TreeView_Init()
-        get_RefreshTimer().Enabled = False
+        RefreshTimer.Enabled = False
     End Sub
     Private Sub OnScrollStopped(ByVal d6 As Object, ByVal e6 As System.EventArgs)
         VerticalScrollEvents()
-        get_RefreshTimer2().Enabled = False
+        RefreshTimer2.Enabled = False
     End Sub
     Private Sub OnInputPositionStopped(ByVal d7 As Object, ByVal e7 As System.EventArgs)
         InputPositionEvents()
-        get_AutoSaveTimer().Enabled = False
+        AutoSaveTimer.Enabled = False
     End Sub
     ''' <summary>
     ''' Highlights the navigation node whose target section holds the caret and scrolls that node
@@ -229,7 +229,7 @@ Partial Public NotInheritable Class OutputFrm
         Dim xInputPos As Integer
         Dim CurrentTarget As DocumentTarget = Nothing
         If ProcNotRunning = True Then
-            If Me.get_NavigationTree().Nodes.Count > 0 Then
+            If Me.NavigationTree.Nodes.Count > 0 Then
                 ' xInputPos becomes the end of the caret's line, so a target starting later on the
                 ' same line still counts as reached. If no line qualifies, it stays 0.
                 If textControl1.InputPosition.TextPosition = textControl1.Lines(textControl1.Lines.Count).Start + textControl1.Lines(textControl1.Lines.Count).Length - 1 Then
@@ -266,7 +266,7 @@ Partial Public NotInheritable Class OutputFrm
                     Exit Sub
                 End If
                 Dim objHitTestedNodes() As System.Windows.Forms.TreeNode
-                objHitTestedNodes = get_NavigationTree().Nodes.Find(CurrentTarget.TargetName, True)
+                objHitTestedNodes = NavigationTree.Nodes.Find(CurrentTarget.TargetName, True)
                 Dim TName As String
                 ' Unless the second character is 2, a name with no matching node is tried again
                 ' with its first letter swapped between "d" and "i".
@@ -281,7 +281,7 @@ Partial Public NotInheritable Class OutputFrm
                             NewThing = "d"
                         End If
                         TName = NewThing & NewThing2
-                        objHitTestedNodes = get_NavigationTree().Nodes.Find(TName, True)
+                        objHitTestedNodes = NavigationTree.Nodes.Find(TName, True)
                     End If
                 End If
                 If objHitTestedNodes.Length = 0 Then Exit Sub
@@ -344,9 +344,9 @@ Partial Public NotInheritable Class OutputFrm
             End If
             If LabelCurrentPage > textControl1.Pages Then LabelCurrentPage = textControl1.Pages
 
-            get_TitleLabel().Text = "Page " & LabelCurrentPage & " of " & textControl1.Pages
+            TitleLabel.Text = "Page " & LabelCurrentPage & " of " & textControl1.Pages
         Else
-            get_TitleLabel().Text = ""
+            TitleLabel.Text = ""
         End If
     End Sub
     Private Sub ExportPageImage()
@@ -377,9 +377,9 @@ Partial Public NotInheritable Class OutputFrm
         textControl1.Save(ReportSettings.dropboxLocation & "\AnimatedImage.tx2", StreamType.InternalFormat, Psav)
         ' FName is opened only after Save, so the file has to exist by then.
         Dim fs As New System.IO.FileStream(FName, IO.FileMode.Open)
-        newTextForm.get_LogoPictureBox().BackgroundImage = Drawing.Image.FromStream(fs)
+        newTextForm.LogoPictureBox.BackgroundImage = Drawing.Image.FromStream(fs)
         fs.Close()
-        newTextForm.get_LogoPictureBox().Tag = ImageCount
+        newTextForm.LogoPictureBox.Tag = ImageCount
         newTextForm.HeightandWidth()
         ' True marks the slot as taken, so the next enlarged image gets another number.
         ReportSettings.ImageClosed(ImageCount) = True

@@ -17,40 +17,40 @@ Partial Public NotInheritable Class OutputFrm
         Dim S_ As String = CType(sender, ToolStripMenuItem).Name
 
         Select Case S_
-            Case get_UndoItem().Name, GetMenuItem69().Name
+            Case UndoItem.Name, GetMenuItem69().Name
                 Undo()
 
-            Case get_RedoItem().Name, GetMenuItem72().Name
+            Case RedoItem.Name, GetMenuItem72().Name
                 Redo()
 
             Case GetMenuItem57().Name, GetSecondMenuItem().Name
                 ExportPageImage()
 
-            Case get_CutItem().Name, get_CutMenuItem().Name
+            Case CutItem.Name, CutMenuItem.Name
                 Cut()
 
-            Case get_PasteItem().Name, get_CopyMenuItem().Name
+            Case PasteItem.Name, CopyMenuItem.Name
                 Copy()
 
-            Case get_SelectAllItem().Name, get_PasteMenuItem().Name
+            Case SelectAllItem.Name, PasteMenuItem.Name
                 Paste()
 
             Case GetMenuItem35().Name, GetMenuItem87().Name
                 Font()
 
-            Case get_FindItem().Name, GetMenuItem92().Name
+            Case FindItem.Name, GetMenuItem92().Name
                 textControl1.Clear()
 
-            Case get_ReplaceItem().Name, GetMenuItem104().Name
+            Case ReplaceItem.Name, GetMenuItem104().Name
                 textControl1.SelectAll()
 
-            Case get_PrintPreviewMenuItem().Name, GetMenuItem113().Name
+            Case PrintPreviewMenuItem.Name, GetMenuItem113().Name
                 WritePageBreak()
 
-            Case get_OptionsItem().Name, GetMenuItem122().Name
+            Case OptionsItem.Name, GetMenuItem122().Name
                 Find()
 
-            Case get_HelpItem().Name, GetMenuItem132().Name
+            Case HelpItem.Name, GetMenuItem132().Name
                 textControl1.Replace()
 
         End Select ' S_

@@ -2,7 +2,6 @@ Namespace Renlevo
 Partial Class PanelFrm
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents _menuPPNorm As ToolStripMenuItem
     Friend WithEvents _menuPPWei As ToolStripMenuItem
     Friend WithEvents _separatorToolStripMenuItem46 As ToolStripSeparator
     Friend WithEvents _menuPPCS As ToolStripMenuItem

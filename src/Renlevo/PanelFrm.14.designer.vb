@@ -2,7 +2,6 @@ Namespace Renlevo
 Partial NotInheritable Class PanelFrm
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents _separatorToolStripMenuItem107 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents _menuNegBinReg1 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents _menuZINBReg1 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents _separatorToolStripMenuItem77b As System.Windows.Forms.ToolStripSeparator
@@ -62,6 +61,5 @@ Partial NotInheritable Class PanelFrm
     Friend WithEvents _separatorToolStripMenuItem140 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents _menuCoxRegNI4 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents _menuCoxRegSup4 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents _menuCoxRegEq4 As System.Windows.Forms.ToolStripMenuItem
 End Class
 End Namespace

@@ -2,7 +2,6 @@ Namespace Renlevo
 Partial Public NotInheritable Class PanelFrm
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents _menuForecastingDecomp As System.Windows.Forms.ToolStripMenuItem
     Public WithEvents P_038_TSDecomp_3 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents _menuForecastingForecast As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents _menuARIMA3 As System.Windows.Forms.ToolStripMenuItem
@@ -62,6 +61,5 @@ Partial Public NotInheritable Class PanelFrm
     Friend WithEvents _menuCombPlot6 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents _menuCombPlot2_6 As System.Windows.Forms.ToolStripMenuItem
     Public WithEvents P_089_PieChart_1 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents _separatorToolStripMenuItem63 As System.Windows.Forms.ToolStripSeparator
 End Class
 End Namespace

@@ -2,9 +2,7 @@ Namespace Renlevo
 Partial Public NotInheritable Class PassForm
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents MainMenu As System.Windows.Forms.MenuStrip
     Friend WithEvents MenuWindowItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents MenuWindowSubItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuWindowSeparator1 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents MenuWindowSeparator2 As System.Windows.Forms.ToolStripSeparator
     Public WithEvents Menu_Window_Last1 As System.Windows.Forms.ToolStripMenuItem
@@ -17,15 +15,8 @@ Partial Public NotInheritable Class PassForm
     Public WithEvents Menu_Window_Recent As System.Windows.Forms.ToolStripMenuItem
     Public WithEvents FavoritesButton As RENLEVO1.DropDownButtonOrange
     Public WithEvents RecentButton As RENLEVO1.DropDownButtonOrange
-    Friend WithEvents ContentPanel As RENLEVO1.PanelNC
-    Friend WithEvents CloseButton As RENLEVO1.ButtonOrange
-    Friend WithEvents PrintButton As RENLEVO1.ButtonOrange
-    Friend WithEvents SidePanel As RENLEVO1.PanelNC
     Friend WithEvents HeaderPanel As RENLEVO1.PanelNC
-    Friend WithEvents SaveButton As RENLEVO1.ButtonOrange
     Friend WithEvents PagesContextMenu As System.Windows.Forms.ContextMenuStrip
-    Friend WithEvents PagesMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ExportMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents FooterPanel As RENLEVO1.PanelNC
     Friend WithEvents TitleLabel As RENLEVO1.LabelNC
     Friend WithEvents SubtitleLabel As RENLEVO1.LabelNC
@@ -54,7 +45,5 @@ Partial Public NotInheritable Class PassForm
     Friend WithEvents TargetLabel As RENLEVO1.LabelNC
     Friend WithEvents OwnerLabel As RENLEVO1.LabelNC
     Friend WithEvents GroupLabel As RENLEVO1.LabelNC
-    Friend WithEvents LinkLabel As RENLEVO1.LabelNC
-    Friend WithEvents HelpMenuItem As System.Windows.Forms.ToolStripMenuItem
 End Class
 End Namespace
