@@ -1,11 +1,11 @@
 Namespace Reporting
  Friend NotInheritable Partial Class BoxPlotDataBuilder
 
-   Private _options As ModelResults.MRType
+   Private _options As BootSettings.MRType
    Private _reportKind As Integer
    Private _currentRow As Integer
    Private Parameters As ReportModel.VariableInfo()
-   Private BoxPlotInput As BoxPlot.BoxPlotInStructure
+   Private BoxPlotInput As BoxPlotRendering.BoxPlotInStructure
    Private BoxPlotCount As Integer
    Private _lastSectionIndex As Integer
    Private OutputFileName As String

@@ -5,6 +5,7 @@ Imports System.Drawing.Imaging
 Imports System.Drawing.Drawing2D
 Imports FENBEFEN.Enums
 
+Imports DrawingTypes = Reporting.ScatterPlots
 Namespace Reporting
 Partial Module BoxPlotRendering
 

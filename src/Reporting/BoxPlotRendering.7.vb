@@ -1,3 +1,4 @@
+Imports DrawingTypes = Reporting.ScatterPlots
 Namespace Reporting
 	Partial Module BoxPlotRendering
 		Public Sub DrawLegend(ByVal Task As Integer, ByRef BP As BoxPlotStructure, ByRef gr As Graphics)

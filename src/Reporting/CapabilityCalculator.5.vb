@@ -14,7 +14,7 @@ Partial Friend NotInheritable Class CapabilityCalculator
         Dim TempTarget() As Double, i As Integer
         Try
             For i = 0 To 9
-                PlotLines(i).Setup(1)
+                PlotLines(i).Initialize(1)
             Next i
             StatNum = 72
             ' DataNum always follows StatNum.
@@ -77,7 +77,7 @@ Partial Friend NotInheritable Class CapabilityCalculator
         Dim lecusum As Boolean, gecusum As Boolean, i As Integer
         Try
             For i = 0 To 9
-                PlotLines(i).Setup(1)
+                PlotLines(i).Initialize(1)
             Next i
             StatNum = 76
             DataNum = StatNum + 1
@@ -120,7 +120,7 @@ Partial Friend NotInheritable Class CapabilityCalculator
          TypeOne As DensityPlotTypes.PlotLineKind, i As Integer
         Try
             For i = 0 To 9
-                PlotLines(i).Setup(1)
+                PlotLines(i).Initialize(1)
             Next i
             StatNum = 80
             DataNum = StatNum + 1

@@ -35,7 +35,7 @@ Partial Friend NotInheritable Class ChartBuilder4
 		Dim QCPlotLineArray(9) As DensityPlotTypes.QCPlotLineDataType
 			Dim i As Integer, nextpl As Integer, maxcol As Integer
 			For i = 0 To 9
-				Call QCPlotLineArray(i).SetSize(1)
+				Call QCPlotLineArray(i).Initialize(1)
 			Next
 
 			nextpl = 44

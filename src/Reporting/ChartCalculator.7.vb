@@ -23,7 +23,7 @@ Namespace Reporting
             Dim lineIndex As Integer
             Try
                 For lineIndex = 0 To 9
-                    plotLines(lineIndex).Init(1)
+                    plotLines(lineIndex).Initialize(1)
                 Next
 
                 firstCode = 64

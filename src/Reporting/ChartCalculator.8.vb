@@ -25,7 +25,7 @@ Partial Friend NotInheritable Class ChartCalculator
             ' Every point below goes into Groups(1), so each of the ten line series gets its one
             ' group before any point is added.
             For i = 0 To 9
-                xn2(i).AddGroup(1)
+                xn2(i).Initialize(1)
             Next i
             width = 80
             height = 81

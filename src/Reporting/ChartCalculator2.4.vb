@@ -32,7 +32,7 @@ Namespace Reporting
 			Try
 				ReDim vArr(9)
 				For i = 0 To 9
-					vArr(i).SetDataMode(1)
+					vArr(i).Initialize(1)
 				Next
 				LabelStyle = 44
 				Major = 45

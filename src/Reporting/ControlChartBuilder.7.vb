@@ -11,7 +11,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
             Dim lines(9) As DensityPlotTypes.QCPlotLineDataType
             Dim lineKind As DensityPlotTypes.PlotLineKind
             For xx As Integer = 0 To 9
-                lines(xx).InitGroups(1)
+                lines(xx).Initialize(1)
             Next
             Dim sigmaWidth, upperLine As Double
             For _chartIndex = 1 To Parameters.obscount

@@ -1,3 +1,4 @@
+Imports PlotDrawing = Reporting.DensityPlotTypes
 Namespace Reporting
 Partial Friend NotInheritable Class ControlChartBuilder2
 
@@ -13,7 +14,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 			Dim lk As PlotDrawing.PlotLineKind
 			Dim jl(9) As PlotDrawing.QCPlotLineDataType
 			For y = 0 To 9
-				jl(y).SetSize(1)
+				jl(y).Initialize(1)
 			Next y
 			p1 = 80
 			p2 = 81
@@ -131,7 +132,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 			ls.T = ls.Y & ResourceStrings.GetText(223631)
 			ls.G = ResourceStrings.GetText(24172)
 			ls.XVarDataType = _chartParams.LabelVarDataType
-			PlotDrawing.RenderPlot(PlotDrawing.ChartState.Empty2, _chartParams.obscount, jl, ls, p1, p2, Ordinals(Quota), Headers, Tag, Comment, Items, _panel, i)
+			PlotDrawing.RenderPlot(PlotDrawing.PlotLineStyles.Empty2, _chartParams.obscount, jl, ls, p1, p2, Ordinals(Quota), Headers, Tag, Comment, Items, _panel, i)
 
 		Catch ex As Exception
 			_errorMessage = ResourceStrings.GetText(987661)

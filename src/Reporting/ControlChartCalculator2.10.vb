@@ -1,3 +1,4 @@
+Imports PlotDrawing = Reporting.DensityPlotTypes
 Namespace Reporting
 Partial Friend NotInheritable Class ControlChartCalculator2
 
@@ -16,7 +17,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
             ' Red Dot EwmaC Chart line and text on the top
             Dim QCPlotData(9) As PlotDrawing.QCPlotLineDataType
             For i = 0 To 9
-                QCPlotData(i).SetPointSymbol(1)
+                QCPlotData(i).Initialize(1)
             Next i
             Dim dotlrow As Integer = 80
             Dim dotlColNo As Integer = 81
@@ -140,7 +141,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
 
 
             ' Plot Red Dot Plot and add text
-            PlotDrawing.RenderPlot(PlotDrawing.ChartState.Empty2, _chartParams.obscount, QCPlotData, Labels, dotlrow, dotlColNo,
+            PlotDrawing.RenderPlot(PlotDrawing.PlotLineStyles.Empty2, _chartParams.obscount, QCPlotData, Labels, dotlrow, dotlColNo,
                                    _chartNumbers(_chartCount), _labelTexts, _blockTotal, _blockText, _chartFields, _panelForm, 0)
 
         Catch ex As Exception
@@ -163,7 +164,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
             ' Red Dot EwmaC Chart line and text on the top
             Dim QCPlotData(9) As PlotDrawing.QCPlotLineDataType
             For i = 0 To 9
-                QCPlotData(i).SetPointSymbol(1)
+                QCPlotData(i).Initialize(1)
             Next i
             Dim dotlrow As Integer = 84
             Dim dotlColNo As Integer = 85
@@ -205,7 +206,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
 
 
             ' Plot Red Dot Plot and add text
-            PlotDrawing.RenderPlot(PlotDrawing.ChartState.Secondary, _chartParams.obscount, QCPlotData, Labels, dotlrow, dotlColNo,
+            PlotDrawing.RenderPlot(PlotDrawing.PlotLineStyles.Secondary, _chartParams.obscount, QCPlotData, Labels, dotlrow, dotlColNo,
                                    _chartNumbers(_chartCount), _labelTexts, _blockTotal, _blockText, _chartFields, _panelForm, 0)
 
         Catch ex As Exception

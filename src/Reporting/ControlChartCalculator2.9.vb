@@ -126,7 +126,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
             ' and secondary limits, 9 target and specs. The sigma bands go to y_var(lineKind).
             Dim y_var(9) As DensityPlotTypes.QCPlotLineDataType
             For i = 0 To 9
-                y_var(i).AddGroup(1)
+                y_var(i).Initialize(1)
             Next i
             ipane = 64
             Mult = 65

@@ -100,7 +100,7 @@ Partial Module OddsRatioCalculator
     ''' Fills totals and marginal and conditional proportions of the two-by-two table, then interval
     ''' limits with fixed methods.
     ''' </summary>
-    Public Sub ComputeContingencyStats(ByRef alpha As Double, ByRef table As ConfidenceLimits.ContingencyTable)
+    Public Sub ComputeContingencyStats(ByRef alpha As Double, ByRef table As ConfidenceLimits.SampleStatistics)
         table.N11 = table.Freq11
         table.N12 = table.Freq12
         table.N21 = table.Freq21

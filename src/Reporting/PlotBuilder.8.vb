@@ -20,7 +20,7 @@ Partial Friend NotInheritable Class PlotBuilder
         ' matching numbering.
         Parms.PlotSubType = CType(plotSubType, FENBEFEN.Enums._ForestSubType)
 
-        Parms.PutCommonParms(FENBEFEN.Enums._FormType.ForestPlotFrm, inString)
+        Parms.SetupForm(FENBEFEN.Enums._FormType.ForestPlotFrm, inString)
 
         Dim BGW As New System.ComponentModel.BackgroundWorker()
 

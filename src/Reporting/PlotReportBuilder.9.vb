@@ -25,7 +25,7 @@ Namespace Reporting
             ForestIn.InString = InString
 
             Forest.PlotSubType = PlotSubType
-            Forest.InitOutput(_FormType.ForestPlotFrm, InString)
+            Forest.SetupForm(_FormType.ForestPlotFrm, InString)
 
             ' A fresh BackgroundWorker on each call keeps separate plot runs from sharing one
             ' worker.

@@ -7,7 +7,7 @@ Partial Module RegressionMethods
     ''' bound of at least 3. Each section starts with a plain assignment, so any earlier text in
     ''' those slots is replaced.
     ''' </summary>
-    Public Sub BuildRegressionSummary(ByRef d As Statistics.LinRegType, ByRef e() As String)
+    Public Sub BuildRegressionSummary(ByRef d As Regression.LinRegType, ByRef e() As String)
 
         e(1) = ResourceStrings.GetText(1104666)
         e(1) = e(1) & ResourceStrings.GetText(1104783)

@@ -227,7 +227,7 @@ Partial Friend NotInheritable Class ReportBuilder26
             End If
 
             ' Sections Title through 6 are rendered for every variable, whatever flags are set.
-            For section As ChartModels.ColumnIndex = ChartModels.ColumnIndex.Title To CType(6, ChartModels.ColumnIndex)
+            For section As CountingHelpers.ColumnIndex = CountingHelpers.ColumnIndex.Title To CType(6, CountingHelpers.ColumnIndex)
                 RenderSection(section)
             Next
 

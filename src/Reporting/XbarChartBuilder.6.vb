@@ -2,6 +2,7 @@ Option Strict Off
 Option Explicit On
 Imports System.Math
 Imports System.Windows.Forms
+Imports PlotDrawing = Reporting.DensityPlotTypes
 Namespace Reporting
 Partial Friend NotInheritable Class XbarChartBuilder
 
@@ -35,7 +36,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 				' Each of the ten series holds one group. The slots are used as follows: 0 raw
 				' data, 1 subgroup means, 2 center, 3 trend, 4 primary limits, 5 secondary limits,
 				' 9 target and specs, and the zone lines start at PlotLineKind.Start.
-				nullchar(jx).SingleLine(1)
+				nullchar(jx).Initialize(1)
 			Next jx
 			
 			LF = 64
@@ -142,7 +143,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
             LSI.T = LSI.Y & StringTable.GetString(223631)
             LSI.G = StringTable.GetString(24172)
             LSI.XVarDataType = _chartParams.LabelVarDataType
-            Call PlotDrawing.RenderPlot(PlotDrawing.ChartState.Default2, _chartParams.obscount, nullchar, LSI, LF, LL, _plotFlags(_currentPass), _labelNamesA, _annotationCount, _annotationText, _annotationItems, _panelForm, 0)
+            Call PlotDrawing.RenderPlot(PlotDrawing.PlotLineStyles.Default2, _chartParams.obscount, nullchar, LSI, LF, LL, _plotFlags(_currentPass), _labelNamesA, _annotationCount, _annotationText, _annotationItems, _panelForm, 0)
 
         Catch C
             _errorMessage = StringTable.GetString(987280)
@@ -181,7 +182,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 			'° Set all points to be a single datapoint plot.
 			
 			For jx = 0 To 9
-				nullchar(jx).SingleLine(1)
+				nullchar(jx).Initialize(1)
 			Next jx
 			
 			LF = 80
@@ -276,7 +277,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
             LSI.T = LSI.Y & StringTable.GetString(223631)
             LSI.G = StringTable.GetString(24172)
             LSI.XVarDataType = _chartParams.LabelVarDataType
-            Call PlotDrawing.RenderPlot(PlotDrawing.ChartState.Empty2, _chartParams.obscount, nullchar, LSI, LF, LL, _plotFlags(_currentPass), _labelNamesA, _annotationCount, _annotationText, _annotationItems, _panelForm, 0)
+            Call PlotDrawing.RenderPlot(PlotDrawing.PlotLineStyles.Empty2, _chartParams.obscount, nullchar, LSI, LF, LL, _plotFlags(_currentPass), _labelNamesA, _annotationCount, _annotationText, _annotationItems, _panelForm, 0)
 
         Catch C0
             ' As with the X-bar chart, failures are reported only through _errorMessage.

@@ -17,7 +17,7 @@ Namespace Reporting
                 ' Slot 0 holds the raw data, 1 the EWMA points, 2 the centre line, 4 the limit
                 ' band and 9 the specification lines.
                 For intCntr = 0 To 9
-                    Labels(intCntr).InitializeData(1)
+                    Labels(intCntr).Initialize(1)
                 Next intCntr
 
                 d = 68
@@ -89,7 +89,7 @@ Namespace Reporting
             Try
 
                 For intCntr = 0 To 9
-                    Labels(intCntr).InitializeData(1)
+                    Labels(intCntr).Initialize(1)
                 Next intCntr
 
                 d = 84

@@ -18,7 +18,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
       ' Every one of the ten plot slots needs one group, because each series below writes to
       ' Groups(1) of its slot.
       For i As Integer = 0 To 9
-        AllPlots(i).Init(1)
+        AllPlots(i).Initialize(1)
       Next i
       UCLline = 64
       LCLline = 65

@@ -21,7 +21,7 @@ Namespace Reporting
                     ' upward.
                     Dim LPD(9) As DensityPlotTypes.QCPlotLineDataType, i As Integer
                     For i = 0 To 9
-                        LPD(i).Format(1) 'PLT_INIT
+                        LPD(i).Initialize(1) 'PLT_INIT
                     Next i
 
                     Dim ColorStart As Integer, ColorEnd As Integer

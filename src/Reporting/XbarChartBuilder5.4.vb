@@ -33,7 +33,7 @@ Namespace Reporting
                 ' trend, 4 and 5 the primary and secondary limits, and 9 the spec limits.
                 ReDim data(9)
                 For PlotNum = 0 To 9
-                    data(PlotNum).UseBlank(1)
+                    data(PlotNum).Initialize(1)
                 Next
                 Row = 44
                 Iflag = 45

@@ -17,7 +17,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
         Try
             Dim elimit(9) As DensityPlotTypes.QCPlotLineDataType
             For k As Integer = 0 To 9
-                elimit(k).SetDataType(1)
+                elimit(k).Initialize(1)
             Next
             series1 = 80
             series2 = 81
@@ -116,7 +116,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
         Try
             Dim elimit(9) As DensityPlotTypes.QCPlotLineDataType
             For k As Integer = 0 To 9
-                elimit(k).SetDataType(1)
+                elimit(k).Initialize(1)
             Next
             series1 = 84
             series2 = 85

@@ -1,5 +1,6 @@
 Option Strict Off
 Option Explicit On
+Imports PlotDrawing = Reporting.DensityPlotTypes
 Namespace Reporting
     Partial Friend NotInheritable Class XbarChartCalculator
 
@@ -141,7 +142,7 @@ Namespace Reporting
                 Dim pl(9) As PlotDrawing.QCPlotLineDataType
 
                 For i As Integer = 0 To 9
-                    pl(i).Init(1)
+                    pl(i).Initialize(1)
                 Next
 
                 Dim firstStyle As Integer = 64

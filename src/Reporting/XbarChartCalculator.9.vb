@@ -17,7 +17,7 @@ Namespace Reporting
                 For i = 0 To 9
                     ' All ten lines are cleared, though only 0, 1, 2, 4 and 9 are filled. The rest
                     ' reach RenderPlot empty.
-                    XbarPlt(i).Clear(1)
+                    XbarPlt(i).Initialize(1)
                 Next
 
                 ' A field is the loop counter, so after the loop it holds obscount + 1.
@@ -97,7 +97,7 @@ Namespace Reporting
 
             Try 'store statistics
                 For i = 0 To 9
-                    XbarPlt(i).Clear(1)
+                    XbarPlt(i).Initialize(1)
                 Next
 
                 For _segmentIndex = 1 To _parameters.obscount
@@ -164,7 +164,7 @@ Namespace Reporting
 
             Try 'store statistics
                 For i = 0 To 9
-                    XbarPlt(i).Clear(1)
+                    XbarPlt(i).Initialize(1)
                 Next
                 For _segmentIndex = 1 To _parameters.obscount
                     ' An arm is flagged when it leaves the band from -CusumH to CusumH. A value
