@@ -1,4 +1,5 @@
 Imports Microsoft.VisualBasic.CompilerServices
+Imports Statistics = Reporting.Regression
 
 Namespace Reporting
 Partial Friend NotInheritable Class DemingRegressionReport

@@ -143,7 +143,7 @@ Namespace Reporting
             ReDim Regression.Group(Regression.NumGroupingLevels)
             For GroupCount_Int = 1 To Regression.NumGroupingLevels
                 ' Each group is sized for LastRow rows, the most any single group can receive.
-                Regression.Group(GroupCount_Int).InitGroup(LastRow, Regression.NumYVars, Regression.NumXVars)
+                Regression.Group(GroupCount_Int).Initialize(LastRow, Regression.NumYVars, Regression.NumXVars)
             Next GroupCount_Int
             ' The first pass also incremented these counters, so they are cleared here. Only the
             ' second pass's counts remain.

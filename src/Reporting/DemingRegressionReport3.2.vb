@@ -160,7 +160,7 @@ Namespace Reporting
             ReDim Analysis.Group(Analysis.NumGroupingLevels)
             For j = 1 To Analysis.NumGroupingLevels
                 ' Each group is sized for every row, because one level may hold them all.
-                Analysis.Group(j).Redim_variables(LastRowIndex, Analysis.NumYVars, Analysis.NumXVars)
+                Analysis.Group(j).Initialize(LastRowIndex, Analysis.NumYVars, Analysis.NumXVars)
             Next j
             Analysis.NumRowsProcessed = 0
             Analysis.MissingCount = 0
