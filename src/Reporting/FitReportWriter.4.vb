@@ -334,7 +334,7 @@ Partial Friend NotInheritable Class FitReportWriter
                     If d.ShowIters = 1 Then
                         AddIterationLine(d)
                         d.Iter(d.NumIterLines).sIt = 1
-                        d.Iter(d.NumIterLines).beta = d.BetaName(i) & " reset from " & CStr(CSng(d.FPT.Beta(i))) & " to lower bound of " & CStr(CSng(d.LowerBound(i)))
+                        d.Iter(d.NumIterLines).Annotation = d.BetaName(i) & " reset from " & CStr(CSng(d.FPT.Beta(i))) & " to lower bound of " & CStr(CSng(d.LowerBound(i)))
                     End If
 
                     d.FPT.Beta(i) = d.LowerBound(i)
@@ -347,7 +347,7 @@ Partial Friend NotInheritable Class FitReportWriter
 
                         AddIterationLine(d)
                         d.Iter(d.NumIterLines).sIt = 1
-                        d.Iter(d.NumIterLines).beta = d.BetaName(i) & " reset from " & CStr(CSng(d.FPT.Beta(i))) & " to upper bound of " & CStr(CSng(d.UpperBound(i)))
+                        d.Iter(d.NumIterLines).Annotation = d.BetaName(i) & " reset from " & CStr(CSng(d.FPT.Beta(i))) & " to upper bound of " & CStr(CSng(d.UpperBound(i)))
                     End If
 
 
@@ -364,7 +364,7 @@ Partial Friend NotInheritable Class FitReportWriter
 
                             AddIterationLine(d)
                             d.Iter(d.NumIterLines).sIt = 1
-                            d.Iter(d.NumIterLines).beta = "unmasking parameter " & d.BetaName(i) & ":  <= " & CStr(CSng(d.UpperBound(i)))
+                            d.Iter(d.NumIterLines).Annotation = "unmasking parameter " & d.BetaName(i) & ":  <= " & CStr(CSng(d.UpperBound(i)))
                         End If
 
                     End If
