@@ -62,7 +62,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
                 _cellValues(4) = StringTable.GetString(951562)
             End If
 
-            _cellValues(5) = ValueFormatter.FormatValue(_analysis.XM(_model.XDNum(_currentIndex)), _labels(12))
+            _cellValues(5) = ValueFormatter.FormatValue(_analysis.AvgVal(_model.XDNum(_currentIndex)), _labels(12))
             ' A zero standard error would divide by zero, so the statistic, p-value and partial R²
             ' are skipped.
             If _standardError > 0 Then

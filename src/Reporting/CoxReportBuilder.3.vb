@@ -20,7 +20,7 @@ Namespace Reporting
             ' Sized for every row up front and trimmed to N1 once the kept rows are known.
             ReDim _records(_decimalDigits)
             _analysis.N1 = 0
-            _analysis.N2.Total = 0
+            _analysis.RowTotals.Total = 0
             _analysis.RowsExcluded = 0
             _analysis.NumCensored = 0
             _analysis.NumDeaths = 0
@@ -97,7 +97,7 @@ Namespace Reporting
                     End If
                     If _exportFormat = 0 Then
                         _analysis.N1 = _analysis.N1 + 1
-                        _analysis.N2.Total = _analysis.N2.Total + 1
+                        _analysis.RowTotals.Total = _analysis.RowTotals.Total + 1
                         With _records(_analysis.N1)
                             .Row = _rowIndex2
                             .Censor = _censorCode

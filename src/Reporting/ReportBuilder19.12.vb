@@ -53,7 +53,7 @@ Partial Friend NotInheritable Class ReportBuilder19
             Else
                 _rowValues(4) = StringTable.GetString(951562)
             End If
-            _rowValues(5) = ValueFormatter.FormatValue(_analysisData.Means(_model.XDNum(_rowIndex2)), _formatStrings(12))
+            _rowValues(5) = ValueFormatter.FormatValue(_analysisData.AvgVal(_model.XDNum(_rowIndex2)), _formatStrings(12))
             ' With a zero standard error, columns 6 to 8 stay Nothing and print empty, which
             ' avoids dividing by zero.
             If _standardError > 0.0# Then

@@ -65,7 +65,7 @@ Partial Friend NotInheritable Class ReportBuilder23
 			Else
 				_rowValues(4) = StringTable.GetString(951562)
 			End If
-			_rowValues(5) = ValueFormatter.FormatValue(_analysis.XMeans(_coxModel.XDNum(_currentX)), _labels(12))
+			_rowValues(5) = ValueFormatter.FormatValue(_analysis.AvgVal(_coxModel.XDNum(_currentX)), _labels(12))
 			' With a zero standard error, columns 6 to 8 stay Nothing from the ReDim and print
 			' blank.
 			If _standardError > 0 Then
