@@ -1,5 +1,5 @@
 Namespace Reporting
-Partial Public NotInheritable Class PoissonModels
+Partial Friend NotInheritable Class PoissonModels
 
     <Serializable()> Public Structure AnalysisData : Implements ICloneable
         Dim Alpha As Double
