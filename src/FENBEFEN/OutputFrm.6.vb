@@ -290,7 +290,7 @@ Partial Public NotInheritable Class OutputFrm
         ' The recent-files target must be set before InitRecentFiles uses it.
         _fileHandler.RecentFilesMenuItem = ExportMenuItem2
         _fileHandler.InitRecentFiles()
-        GetMenuItem175().Checked = ReportSettings.Options <> 0
+        GetMenuItem175().Checked = ReportSettings.RenameOutput <> 0
     End Sub
 End Class
 End Namespace

@@ -18,7 +18,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
 		ReportPrinter.ApplyTabStops(_rulers(1), Header)
 		Header.FirstSectionTitle = 1
 		ReportPrinter.WriteTitle2(StringTable.GetString(1339499), SectionTreeTitle, 0, Header)
-		Header.Color = System.Drawing.Color.FromArgb(ReportSettings.SectionColor)
+		Header.Color = ReportSettings.SectionColor
 		If ReportSettings.ShowSectionColor <> 0 Then
 			ReportPrinter.WriteCells(StringTable.GetString(37189) & SectionTreeTitle & StringTable.GetString(36888), 0, Header)
 		End If
