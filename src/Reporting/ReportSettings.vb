@@ -494,17 +494,23 @@ Module ReportSettings
         End Get
     End Property
 
-    Public ImageScaling As ScreenScaling = ReadScreenScaling()
+    Private _imageScaling As ScreenScaling
 
-    Private Function ReadScreenScaling() As ScreenScaling
-        Dim result As ScreenScaling
-        Using g As Graphics = Graphics.FromHwnd(IntPtr.Zero)
-            result.CurrentResolutionScale = g.DpiX
-        End Using
-        result.ScaleFactor = result.CurrentResolutionScale / 96.0
-        result.ShowToolbarImages = True
-        Return result
-    End Function
+    ''' <summary>
+    ''' The screen's scaling, read from the display on first use.
+    ''' </summary>
+    Public ReadOnly Property ImageScaling As ScreenScaling
+        Get
+            If _imageScaling.CurrentResolutionScale = 0 Then
+                Using g As Graphics = Graphics.FromHwnd(IntPtr.Zero)
+                    _imageScaling.CurrentResolutionScale = g.DpiX
+                End Using
+                _imageScaling.ScaleFactor = _imageScaling.CurrentResolutionScale / 96.0
+                _imageScaling.ShowToolbarImages = True
+            End If
+            Return _imageScaling
+        End Get
+    End Property
 
     Public ShowGrid As Boolean
     Public IsSyncing As Boolean
