@@ -1,0 +1,94 @@
+Namespace FENBEFEN
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Public Class ExampleLoadFrm
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing Then
+                If Not components Is Nothing Then
+                    components.Dispose()
+                End If
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.ListBox_Files = New System.Windows.Forms.ListBox()
+        Me.Button_Browse = New System.Windows.Forms.Button()
+        Me.Button_OK = New System.Windows.Forms.Button()
+        Me.Button_Cancel = New System.Windows.Forms.Button()
+        Me.SuspendLayout()
+        '
+        'ListBox_Files
+        '
+        Me.ListBox_Files.Location = New System.Drawing.Point(12, 12)
+        Me.ListBox_Files.Name = "ListBox_Files"
+        Me.ListBox_Files.Size = New System.Drawing.Size(336, 186)
+        Me.ListBox_Files.TabIndex = 0
+        '
+        'Button_Browse
+        '
+        Me.Button_Browse.Location = New System.Drawing.Point(12, 215)
+        Me.Button_Browse.Name = "Button_Browse"
+        Me.Button_Browse.Size = New System.Drawing.Size(30, 23)
+        Me.Button_Browse.TabIndex = 1
+        Me.Button_Browse.Text = "..."
+        Me.Button_Browse.UseVisualStyleBackColor = True
+        '
+        'Button_OK
+        '
+        Me.Button_OK.Location = New System.Drawing.Point(192, 215)
+        Me.Button_OK.Name = "Button_OK"
+        Me.Button_OK.Size = New System.Drawing.Size(75, 23)
+        Me.Button_OK.TabIndex = 2
+        Me.Button_OK.Text = "OK"
+        Me.Button_OK.UseVisualStyleBackColor = True
+        '
+        'Button_Cancel
+        '
+        Me.Button_Cancel.Location = New System.Drawing.Point(273, 215)
+        Me.Button_Cancel.Name = "Button_Cancel"
+        Me.Button_Cancel.Size = New System.Drawing.Size(75, 23)
+        Me.Button_Cancel.TabIndex = 3
+        Me.Button_Cancel.Text = "Cancel"
+        Me.Button_Cancel.UseVisualStyleBackColor = True
+        Me.Button_Cancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        '
+        'ExampleLoadFrm
+        '
+        Me.AcceptButton = Me.Button_OK
+        Me.CancelButton = Me.Button_Cancel
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.ShowInTaskbar = False
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
+        Me.ClientSize = New System.Drawing.Size(360, 250)
+        Me.Controls.Add(Me.Button_Cancel)
+        Me.Controls.Add(Me.Button_OK)
+        Me.Controls.Add(Me.Button_Browse)
+        Me.Controls.Add(Me.ListBox_Files)
+        Me.Name = "ExampleLoadFrm"
+        Me.Text = ""
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+    Friend WithEvents ListBox_Files As System.Windows.Forms.ListBox
+    Friend WithEvents Button_Browse As System.Windows.Forms.Button
+    Friend WithEvents Button_OK As System.Windows.Forms.Button
+    Friend WithEvents Button_Cancel As System.Windows.Forms.Button
+End Class
+End Namespace
