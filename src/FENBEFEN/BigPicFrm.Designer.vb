@@ -26,8 +26,8 @@ Partial Public Class BigPicFrm
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.Button_Save = New System.Windows.Forms.Button()
-        Me.PictureBox_Logo = New System.Windows.Forms.PictureBox()
-        CType(Me.PictureBox_Logo, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.LogoPictureBox = New System.Windows.Forms.PictureBox()
+        CType(Me.LogoPictureBox, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
         'Button_Save
@@ -39,26 +39,26 @@ Partial Public Class BigPicFrm
         Me.Button_Save.Text = "..."
         Me.Button_Save.UseVisualStyleBackColor = True
         '
-        'PictureBox_Logo
+        'LogoPictureBox
         '
-        Me.PictureBox_Logo.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.PictureBox_Logo.Name = "PictureBox_Logo"
-        Me.PictureBox_Logo.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Zoom
+        Me.LogoPictureBox.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.LogoPictureBox.Name = "LogoPictureBox"
+        Me.LogoPictureBox.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Zoom
         '
         'BigPicFrm
         '
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
         Me.ClientSize = New System.Drawing.Size(400, 300)
-        Me.Controls.Add(Me.PictureBox_Logo)
+        Me.Controls.Add(Me.LogoPictureBox)
         Me.Controls.Add(Me.Button_Save)
         Me.Name = "BigPicFrm"
         Me.Text = ""
-        CType(Me.PictureBox_Logo, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.LogoPictureBox, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
     End Sub
     Friend WithEvents Button_Save As System.Windows.Forms.Button
-    Friend WithEvents PictureBox_Logo As System.Windows.Forms.PictureBox
+    Friend WithEvents LogoPictureBox As System.Windows.Forms.PictureBox
 End Class
 End Namespace

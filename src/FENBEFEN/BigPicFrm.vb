@@ -3,22 +3,18 @@ Imports Reporting
 Namespace FENBEFEN
 ''' <summary>
 ''' Shows a picture of the report enlarged. The report window sets the picture, its slot in
-''' ReportSettings.ImageClosed (the picture box's Tag) and the file the picture was saved to
+''' ReportSettings.ImageClosed (LogoPictureBox.Tag) and the file the picture was saved to
 ''' (CopyFName), which the button copies elsewhere. Closing the window frees the slot.
 ''' </summary>
 Public Class BigPicFrm
 
     Friend CopyFName As String
 
-    Friend Function get_LogoPictureBox() As PictureBox
-        Return PictureBox_Logo
-    End Function
-
     ''' <summary>
     ''' Sizes the window to the picture, within the screen's working area.
     ''' </summary>
     Friend Sub HeightandWidth()
-        Dim picture As Image = PictureBox_Logo.BackgroundImage
+        Dim picture As Image = LogoPictureBox.BackgroundImage
         If picture Is Nothing Then Exit Sub
         Dim area As Rectangle = Screen.FromControl(Me).WorkingArea
         ClientSize = New Size(Math.Min(picture.Width, area.Width), Math.Min(picture.Height + Button_Save.Height, area.Height))
@@ -32,7 +28,7 @@ Public Class BigPicFrm
     End Sub
 
     Private Sub BigPicFrm_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
-        If PictureBox_Logo.Tag IsNot Nothing Then ReportSettings.ImageClosed(CInt(PictureBox_Logo.Tag)) = False
+        If LogoPictureBox.Tag IsNot Nothing Then ReportSettings.ImageClosed(CInt(LogoPictureBox.Tag)) = False
     End Sub
 
 End Class

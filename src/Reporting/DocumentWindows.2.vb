@@ -35,9 +35,9 @@ Partial Friend NotInheritable Class DocumentWindows
         End Get
     End Property
 
-    Public ReadOnly Property LicenseWindow As FENBEFEN.LicenseWindow
+    Public ReadOnly Property LicenseWindow As FENBEFEN.RegistrationForm
         Get
-            Return My.Forms.LicenseWindow
+            Return My.Forms.RegistrationForm
         End Get
     End Property
 

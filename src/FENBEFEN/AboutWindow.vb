@@ -1,0 +1,16 @@
+Imports Reporting
+
+Namespace FENBEFEN
+''' <summary>
+''' Help, About: the program's name, edition and version.
+''' </summary>
+Public Class AboutWindow
+
+    Friend Sub ShowAbout()
+        Text = ReportSettings.MenuName
+        TextBox_Text.Text = ReportSettings.MenuName & vbCrLf & ReportSettings.Licensing.EditionName & vbCrLf & Application.ProductVersion
+        ShowDialog()
+    End Sub
+
+End Class
+End Namespace
