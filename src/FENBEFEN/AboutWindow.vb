@@ -4,7 +4,8 @@ Namespace FENBEFEN
 ''' <summary>
 ''' Help, About: the program's name, edition and version.
 ''' </summary>
-Public Class AboutWindow
+Public NotInheritable Class AboutWindow
+    Inherits HelpTextWindow
 
     Friend Sub ShowAbout()
         Text = ReportSettings.MenuName

@@ -4,7 +4,8 @@ Namespace FENBEFEN
 ''' <summary>
 ''' Help, Citation: the program's name, version and year, to copy into a reference.
 ''' </summary>
-Public Class CitationWindow
+Public NotInheritable Class CitationWindow
+    Inherits HelpTextWindow
 
     Private Sub CitationWindow_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         TextBox_Text.Text = ReportSettings.MenuName & " " & Application.ProductVersion & " (" & _

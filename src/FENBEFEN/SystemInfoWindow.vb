@@ -3,7 +3,8 @@ Namespace FENBEFEN
 ''' Help, System Information: the operating system, the runtime, the processors, the memory the
 ''' program uses and the screen.
 ''' </summary>
-Public Class SystemInfoWindow
+Public NotInheritable Class SystemInfoWindow
+    Inherits HelpTextWindow
 
     Friend Sub ShowInfo()
         TextBox_Text.Text = "OSVersion: " & Environment.OSVersion.ToString & vbCrLf & _

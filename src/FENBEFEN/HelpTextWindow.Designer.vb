@@ -1,6 +1,6 @@
 Namespace FENBEFEN
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
-Partial Public Class SystemInfoWindow
+Partial Public MustInherit Class HelpTextWindow
     Inherits System.Windows.Forms.Form
 
     'Form overrides dispose to clean up the component list.
@@ -36,12 +36,12 @@ Partial Public Class SystemInfoWindow
         Me.TextBox_Text.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
         Me.TextBox_Text.ReadOnly = True
         Me.TextBox_Text.Name = "TextBox_Text"
-        Me.TextBox_Text.Size = New System.Drawing.Size(376, 161)
+        Me.TextBox_Text.Size = New System.Drawing.Size(376, 141)
         Me.TextBox_Text.TabIndex = 0
         '
         'Button_Close
         '
-        Me.Button_Close.Location = New System.Drawing.Point(313, 185)
+        Me.Button_Close.Location = New System.Drawing.Point(313, 165)
         Me.Button_Close.Name = "Button_Close"
         Me.Button_Close.Size = New System.Drawing.Size(75, 23)
         Me.Button_Close.TabIndex = 1
@@ -49,7 +49,7 @@ Partial Public Class SystemInfoWindow
         Me.Button_Close.UseVisualStyleBackColor = True
         Me.Button_Close.DialogResult = System.Windows.Forms.DialogResult.Cancel
         '
-        'SystemInfoWindow
+        'HelpTextWindow
         '
         Me.AcceptButton = Me.Button_Close
         Me.CancelButton = Me.Button_Close
@@ -58,10 +58,10 @@ Partial Public Class SystemInfoWindow
         Me.MinimizeBox = False
         Me.ShowInTaskbar = False
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
-        Me.ClientSize = New System.Drawing.Size(400, 220)
+        Me.ClientSize = New System.Drawing.Size(400, 200)
         Me.Controls.Add(Me.Button_Close)
         Me.Controls.Add(Me.TextBox_Text)
-        Me.Name = "SystemInfoWindow"
+        Me.Name = "HelpTextWindow"
         Me.Text = ""
         Me.ResumeLayout(False)
         Me.PerformLayout()
