@@ -1,5 +1,3 @@
-Imports Reporting
-
 Namespace FENBEFEN
 ''' <summary>
 ''' The window of the dendrograms of the rows and columns of a grid (graph item 75).

@@ -1,5 +1,3 @@
-Imports Reporting
-
 Namespace FENBEFEN
 ''' <summary>
 ''' The dendrogram window of the procedure panels (graph item 83).

@@ -1,5 +1,3 @@
-Imports Reporting
-
 Namespace FENBEFEN
 ''' <summary>
 ''' The Pareto chart window of the procedure panels (graph item 73).

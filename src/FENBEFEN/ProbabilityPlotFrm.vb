@@ -1,5 +1,3 @@
-Imports Reporting
-
 Namespace FENBEFEN
 ''' <summary>
 ''' The probability plot window of the procedure panels (graph item 58).

@@ -1,5 +1,3 @@
-Imports Reporting
-
 Namespace FENBEFEN
 ''' <summary>
 ''' The 3D scatter plot window of the procedure panels (graph item 52).

@@ -1,5 +1,3 @@
-Imports Reporting
-
 Namespace FENBEFEN
 ''' <summary>
 ''' The scatter plot with error bars window of the procedure panels (graph item 54).

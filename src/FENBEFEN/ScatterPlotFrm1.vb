@@ -1,5 +1,3 @@
-Imports Reporting
-
 Namespace FENBEFEN
 ''' <summary>
 ''' The scatter plot window of the procedure panels (graph items 46 and 50).
