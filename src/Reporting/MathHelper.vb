@@ -432,6 +432,11 @@ Module MathHelper
         Return Math.Log10(value)
     End Function
 
+    ''' <summary>The logarithm of value to the given base.</summary>
+    Function LogToBase(ByVal value As Double, ByVal base As Double) As Double
+        Return Math.Log(value) / Math.Log(base)
+    End Function
+
     ''' <summary>ln Gamma(x).</summary>
     Function LogGamma(ByVal x As Double) As Double
         Return MathNet.Numerics.SpecialFunctions.GammaLn(x)
@@ -457,6 +462,14 @@ Module MathHelper
     End Function
 
     Function ArcSin(ByVal value As Double) As Double
+        Return Math.Asin(value)
+    End Function
+
+    Function ASin(ByVal value As Double) As Double
+        Return Math.Asin(value)
+    End Function
+
+    Function ZScore(ByVal value As Double) As Double
         Return Math.Asin(value)
     End Function
 

@@ -46,6 +46,43 @@ Module NormalDistribution
         Return Math.Log(-Math.Log(1 - p))
     End Function
 
+    Function NormalProbability(ByVal z As Double) As Double
+        Return ExtremeValueCdf(z)
+    End Function
+
+    Function PNormMacro(ByVal z As Double) As Double
+        Return ExtremeValueCdf(z)
+    End Function
+
+    Function RobustInv(ByVal p As Double) As Double
+        Return ExtremeValueQuantile(p)
+    End Function
+
+    Function ComputeExtremeValueQuantile(ByVal p As Double) As Double
+        Return ExtremeValueQuantile(p)
+    End Function
+
+    Function LogisticProbability(ByVal z As Double) As Double
+        Return LogisticCdf(z)
+    End Function
+
+    Function PRayleighMacro(ByVal z As Double) As Double
+        Return LogisticCdf(z)
+    End Function
+
+    Function SevInv(ByVal p As Double) As Double
+        Return LogisticQuantile(p)
+    End Function
+
+    Function ComputeLogisticQuantile(ByVal p As Double) As Double
+        Return LogisticQuantile(p)
+    End Function
+
+    ''' <summary>Quantile of the unit exponential, -ln(1 - p).</summary>
+    Function ExponentialQuantile(ByVal p As Double) As Double
+        Return -Math.Log(1 - p)
+    End Function
+
 #End Region
 
 #Region "Chi-square, gamma and beta"
@@ -712,6 +749,10 @@ Module NormalDistribution
 
     Function SigmaFactor(ByVal n As Double) As Double
         Return GetC4(n)
+    End Function
+
+    Function SigmaFactor(ByVal n As Double, ByVal c4 As Double) As Double
+        Return GetF1(n, c4)
     End Function
 
     Function RangeDeviation(ByVal n As Double, ByVal table() As Double) As Double
