@@ -37,12 +37,12 @@ Partial Friend NotInheritable Class AnalysisReport
         ' The tolerance is narrowed to Single before it is printed.
         ReportPrinter.WriteCells(StringTable.GetString(1111421), 0, CSng(ReportState.Tolerance), Alignment, StringTable.GetString(1111458), 0, ReportState.RunCount, 0, HeTestKind)
         ReportPrinter.WriteCells(StringTable.GetString(1111501), 0, ReportState.Threshold, Alignment, StringTable.GetString(959193), 0, ReportState.StepCount, 0, HeTestKind)
-        ReportPrinter.WriteCells(StringTable.GetString(1111538), 0, IndexTable.NumBs, Alignment, StringTable.GetString(898532), 0, ReportState.OptionValue, 0, HeTestKind)
+        ReportPrinter.WriteCells(StringTable.GetString(1111538), 0, _subModel.NumBs, Alignment, StringTable.GetString(898532), 0, ReportState.OptionValue, 0, HeTestKind)
         ReportPrinter.WriteCells(StringTable.GetString(1111559), 0, ReportState.StatusText, 0, HeTestKind)
         If ReportState.ModelKind > 0 Then
             ReportPrinter.WriteCells(StringTable.GetString(1111572), 0, Message, 0, HeTestKind)
         End If
-        If IndexTable.CSeparation = 1 Then
+        If _subModel.CSeparation = 1 Then
             ReportPrinter.WriteBlankLine(HeTestKind)
             ' The same text opens and closes each note block.
             ReportPrinter.WriteCells(StringTable.GetString(1111619), 0, HeTestKind)
@@ -52,7 +52,7 @@ Partial Friend NotInheritable Class AnalysisReport
             ReportPrinter.WriteCells(StringTable.GetString(1112323), 0, HeTestKind)
             ReportPrinter.WriteCells(StringTable.GetString(1111619), 0, HeTestKind)
         End If
-        If IndexTable.QSeparation = 1 Then
+        If _subModel.QSeparation = 1 Then
             ReportPrinter.WriteBlankLine(HeTestKind)
             ReportPrinter.WriteCells(StringTable.GetString(1111619), 0, HeTestKind)
             ReportPrinter.WriteCells(StringTable.GetString(1112467), 0, HeTestKind)

@@ -376,10 +376,10 @@ Namespace Reporting
                 Exit Sub
             End If
             ' Every X column starts active, in its own order.
-            ActiveSet.NumActiveXs = RegressionData.ReportData.NumXs
-            ReDim ActiveSet.ActiveIndex(ActiveSet.NumActiveXs)
-            For xIndex = 1 To ActiveSet.NumActiveXs
-                ActiveSet.ActiveIndex(xIndex) = xIndex
+            _subModel.NumActiveXs = RegressionData.ReportData.NumXs
+            ReDim _subModel.ActiveIndex(_subModel.NumActiveXs)
+            For xIndex = 1 To _subModel.NumActiveXs
+                _subModel.ActiveIndex(xIndex) = xIndex
             Next xIndex
             ' These arrays are indexed by source row number. Rows that were filtered out or had a
             ' missing X keep 0 in all three.

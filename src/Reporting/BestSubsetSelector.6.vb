@@ -174,7 +174,7 @@ Partial Class BestSubsetSelector
                     ' A label longer than 10 characters is replaced by a resource text plus
                     ' ActiveIndex minus Intercept. For example, ActiveIndex 4 with Intercept 1
                     ' appends 3. Len of Nothing is 0, so an unset label is used as is.
-                    If Len(RegressionData.ReportData.df(ActiveSet.ActiveIndex(groupIndex)).Label) <= 10 Then RawParameters(columnCounter) = RegressionData.ReportData.df(ActiveSet.ActiveIndex(groupIndex)).Label Else RawParameters(columnCounter) = ResourceStrings.GetText(2606) & (ActiveSet.ActiveIndex(groupIndex) - RegressionData.ReportData.Intercept)
+                    If Len(RegressionData.ReportData.df(SubModel.ActiveIndex(groupIndex)).Label) <= 10 Then RawParameters(columnCounter) = RegressionData.ReportData.df(SubModel.ActiveIndex(groupIndex)).Label Else RawParameters(columnCounter) = ResourceStrings.GetText(2606) & (SubModel.ActiveIndex(groupIndex) - RegressionData.ReportData.Intercept)
                 Next groupIndex
                 ReportPrinter.WriteRow(RawOutputs(1), 0, RawOutputs(2), 0, RawOutputs(3), 0, RawOutputs(4), 0, RawOutputs(5), 0, RawOutputs(6), 0, RawOutputs(7), 0, RawOutputs(8), 0, reportOptions)
                 ReportPrinter.WriteRow(RawParameters(1), 0, RawParameters(2), 0, RawParameters(3), 0, RawParameters(4), 0, RawParameters(5), 0, RawParameters(6), 0, RawParameters(7), 0, RawParameters(8), 0, reportOptions)

@@ -6,24 +6,24 @@ Partial Class CurveFitter
         FdStep = 10
 
         ' Size of the packed lower triangle, e.g. 3 parameters give 6 entries.
-        FPT.NM = CInt(FPT.NumParms * (FPT.NumParms + 1) / 2)
+        FitSettings.FPT.NM = CInt(FitSettings.FPT.NumParms * (FitSettings.FPT.NumParms + 1) / 2)
 
         '   Redim the arrays used in this computation
         '       HMAT
-        ReDim GradientVector(FPT.NM)
+        ReDim GradientVector(FitSettings.FPT.NM)
         '       HINV
-        ReDim GradientPrev(FPT.NM)
+        ReDim GradientPrev(FitSettings.FPT.NM)
         '       S
-        ReDim DirectionVector(FPT.NumParms)
+        ReDim DirectionVector(FitSettings.FPT.NumParms)
         '       G
-        ReDim FPT.Gradient(FPT.NumParms)
+        ReDim FitSettings.FPT.Gradient(FitSettings.FPT.NumParms)
         '       DG
-        ReDim ScaledVector(FPT.NumParms)
+        ReDim ScaledVector(FitSettings.FPT.NumParms)
 
         ComputeFitStatistics()
 
         ' The fit needs at least as many observations as parameters.
-        If (FPT.NumNmObs < FPT.NumParms) Then
+        If (FitSettings.FPT.NumNmObs < FitSettings.FPT.NumParms) Then
             ErrorMessage = ReportSettings.MessageTexts(588)
             Exit Sub
         End If
@@ -36,24 +36,24 @@ ML110:
 
         ProgressReporter.DoEvents2()
 
-        FPT.SumSquares = FPT.SSError
+        FitSettings.FPT.SumSquares = FitSettings.FPT.SSError
 
         If (RestartFlag = 1) Then
             Dim X(4) As Double
-            For ParamLoop = 1 To FPT.NumParms
+            For ParamLoop = 1 To FitSettings.FPT.NumParms
                 If (ParamLoop <= 4) Then
-                    X(ParamLoop) = FPT.Beta(ParamLoop)
+                    X(ParamLoop) = FitSettings.FPT.Beta(ParamLoop)
                 End If
             Next
 
         End If
 
         ' These are running sums, so they are cleared on every accepted step.
-        ReDim FPT.Gradient(FPT.NumParms)
-        ReDim GradientVector(FPT.NM)
+        ReDim FitSettings.FPT.Gradient(FitSettings.FPT.NumParms)
+        ReDim GradientVector(FitSettings.FPT.NM)
 
         NonFixedCount = 0
-        For ObsIndex = 1 To FPT.NumObs
+        For ObsIndex = 1 To FitSettings.FPT.NumObs
 
             'Update the status bar every 100 rows
             If (ObsIndex Mod 100) = 0 Then
@@ -67,11 +67,11 @@ ML110:
 
 
         '       Derivative Step Size
-        FPT.DerivStep = FdStep * Math.Sqrt(Epsilon)
+        FitSettings.FPT.DerivStep = FdStep * Math.Sqrt(Epsilon)
 
 ML170:
         'Find the derivatives.
-        For ObsIndex = 1 To FPT.NumObs 'each row
+        For ObsIndex = 1 To FitSettings.FPT.NumObs 'each row
 
             'Update the status bar every 50 rows
             If (ObsIndex Mod 50) = 0 Then
@@ -82,17 +82,17 @@ ML170:
             ObsWeight = WeightVector(ObsIndex)
 
             'Forward difference algorithm
-            For BoundLoop = 1 To FPT.NumParms   ' each column
+            For BoundLoop = 1 To FitSettings.FPT.NumParms   ' each column
                 'If the parameter is a fixed parm, skip it.
-                If (FPT.FixedBound(BoundLoop) <> 0) Then
+                If (FitSettings.FPT.FixedBound(BoundLoop) <> 0) Then
 
-                    SavedParam = FPT.Beta(BoundLoop)
+                    SavedParam = FitSettings.FPT.Beta(BoundLoop)
                     ' The step is relative to the parameter size, plus DerivStep, so a parameter
                     ' at zero still gets a nonzero step.
-                    StepSize = FPT.DerivStep * (Math.Abs(SavedParam) + FPT.DerivStep)
+                    StepSize = FitSettings.FPT.DerivStep * (Math.Abs(SavedParam) + FitSettings.FPT.DerivStep)
 
                     'Reestimate that parameter
-                    FPT.Beta(BoundLoop) = FPT.Beta(BoundLoop) + StepSize
+                    FitSettings.FPT.Beta(BoundLoop) = FitSettings.FPT.Beta(BoundLoop) + StepSize
 
                     ProcessObservation()
 
@@ -104,7 +104,7 @@ ML170:
                     End If
 
                     'Reset the parameter
-                    FPT.Beta(BoundLoop) = SavedParam
+                    FitSettings.FPT.Beta(BoundLoop) = SavedParam
                 End If
             Next BoundLoop
 
@@ -116,8 +116,8 @@ ML170:
             '   If a behaved row ...
             If (ObservedValues(ObsIndex) <> -1.7E+308) Then
                 '       Update the gradient sum and the hessian matrix
-                For ParamLoop = 1 To FPT.NumParms   ' each column
-                    FPT.Gradient(ParamLoop) = FPT.Gradient(ParamLoop) - ScaledVector(ParamLoop) * PrevObserved
+                For ParamLoop = 1 To FitSettings.FPT.NumParms   ' each column
+                    FitSettings.FPT.Gradient(ParamLoop) = FitSettings.FPT.Gradient(ParamLoop) - ScaledVector(ParamLoop) * PrevObserved
                     ' Lower triangle is packed by rows. Element (p,q), with q <= p, sits at
                     ' p(p-1)/2+q, e.g. (3,2) is 5.
                     TriangleIndex = CInt((ParamLoop * (ParamLoop - 1)) / 2)
@@ -137,25 +137,25 @@ ML260:
 
 
         ' The undamped matrix and starting parameters are kept so trial steps can be retried.
-        For ParamLoop = 1 To FPT.NM
+        For ParamLoop = 1 To FitSettings.FPT.NM
             GradientPrev(ParamLoop) = GradientVector(ParamLoop)
         Next ParamLoop
-        For ParamLoop = 1 To FPT.NumParms
-            ParamStart(ParamLoop) = FPT.Beta(ParamLoop)
+        For ParamLoop = 1 To FitSettings.FPT.NumParms
+            ParamStart(ParamLoop) = FitSettings.FPT.Beta(ParamLoop)
         Next ParamLoop
 
         'Check the fixed bounds on beta
-        For ParamLoop = 1 To FPT.NumParms
-            If (FPT.FixedBound(ParamLoop) < 0) Then
+        For ParamLoop = 1 To FitSettings.FPT.NumParms
+            If (FitSettings.FPT.FixedBound(ParamLoop) < 0) Then
                 ' A lower-bound parameter (-2) gives a factor of -0.5, so it is freed only when
                 ' the gradient is negative; an upper-bound one (-1) gives 0.5, freed only when it
                 ' is positive. Since the direction starts as minus the gradient, freeing happens
                 ' only when the step would move back inside the bounds. Otherwise the zeroed
                 ' gradient keeps it still.
-                If ((FPT.FixedBound(ParamLoop) + 1.5) * FPT.Gradient(ParamLoop) > 0) Then
-                    FPT.FixedBound(ParamLoop) = 1
+                If ((FitSettings.FPT.FixedBound(ParamLoop) + 1.5) * FitSettings.FPT.Gradient(ParamLoop) > 0) Then
+                    FitSettings.FPT.FixedBound(ParamLoop) = 1
                 Else
-                    FPT.Gradient(ParamLoop) = 0
+                    FitSettings.FPT.Gradient(ParamLoop) = 0
                 End If
             End If
 
@@ -166,14 +166,14 @@ ML330:
         ProgressReporter.DoEvents2()
 
         'Invert HMat, get inverse and dampened Hmat
-        For ParamLoop = 1 To FPT.NumParms
+        For ParamLoop = 1 To FitSettings.FPT.NumParms
             ' Packed diagonal index p(p+1)/2, e.g. parameter 3 sits at 6. Only the diagonal is
             ' damped. Off-diagonals are copied from the saved matrix, so each damping retry starts
             ' again from the undamped matrix.
             TriangleIndex = CInt((ParamLoop * (ParamLoop + 1)) / 2)
             GradientVector(TriangleIndex) = GradientPrev(TriangleIndex) * (1 + LambdaDamp) _
               + WeightSum * LambdaDamp
-            DirectionVector(ParamLoop) = -FPT.Gradient(ParamLoop)
+            DirectionVector(ParamLoop) = -FitSettings.FPT.Gradient(ParamLoop)
             If (ParamLoop > 1) Then
                 PrevParamIndex = ParamLoop - 1
                 For LoopIndex = 1 To PrevParamIndex
@@ -183,22 +183,22 @@ ML330:
         Next ParamLoop
 
         ' Cleared so that only FactorHessian can flag a matrix that cannot be factored.
-        FPT.CantCompute = 0
+        FitSettings.FPT.CantCompute = 0
 
         'Solve the equations HMAT * p = -G i.e. the search direction
-        Call CurveFitRoutines.FactorHessian(FPT.NumParms, _
-         FPT.CantCompute, _
+        Call CurveFitRoutines.FactorHessian(FitSettings.FPT.NumParms, _
+         FitSettings.FPT.CantCompute, _
          NormLambda, _
-         FPT.FixedBound, _
+         FitSettings.FPT.FixedBound, _
          GradientVector)
 
         'If this HMAT is factorable, then solve for S
 
-        If FPT.CantCompute = 0 Then
-            Call CurveFitRoutines.SolveHessian(FPT.NumParms, _
-             FPT.NM, _
+        If FitSettings.FPT.CantCompute = 0 Then
+            Call CurveFitRoutines.SolveHessian(FitSettings.FPT.NumParms, _
+             FitSettings.FPT.NM, _
              NormLambda, _
-             FPT.FixedBound, _
+             FitSettings.FPT.FixedBound, _
              GradientVector, _
              DirectionVector)
 
@@ -208,13 +208,13 @@ ML330:
             DirectionalDerivative = 0.0#
 
             '  Note that the we deleted the fixed parms here
-            For ParamLoop = 1 To FPT.NumParms
+            For ParamLoop = 1 To FitSettings.FPT.NumParms
                 ' Only parameters with FixedBound = 1 move. Fixed ones (0) and those held at a
                 ' bound (negative) get no step.
-                If (FPT.FixedBound(ParamLoop) <> 1) Then
+                If (FitSettings.FPT.FixedBound(ParamLoop) <> 1) Then
                     DirectionVector(ParamLoop) = 0.0#
                 End If
-                DirectionalDerivative = DirectionalDerivative + FPT.Gradient(ParamLoop) * DirectionVector(ParamLoop)
+                DirectionalDerivative = DirectionalDerivative + FitSettings.FPT.Gradient(ParamLoop) * DirectionVector(ParamLoop)
             Next
 
             ' A positive dot product means the direction goes uphill. That direction is dropped
@@ -227,7 +227,7 @@ ML330:
                 ' A full step of 1 is used unless a bound is nearer along the direction.
                 StepCandidate = InitialStep
 
-                For ParamLoop = 1 To FPT.NumParms
+                For ParamLoop = 1 To FitSettings.FPT.NumParms
                     If (DirectionVector(ParamLoop) < 0) Then
                         ' The ratio of bound distance to direction size is found in log space so
                         ' it cannot overflow. It is capped at 1.7E+308 once the log ratio reaches
@@ -282,15 +282,15 @@ ML330:
                 'Update the parameter estimates. Dampen the parameters if necessary.
                 ParamsAtBound = 0
 
-                For ParamLoop = 1 To FPT.NumParms
+                For ParamLoop = 1 To FitSettings.FPT.NumParms
                     'If the parameter is a fixed parm, skip it.
-                    If (FPT.FixedBound(ParamLoop) <> 0) Then
-                        FPT.Beta(ParamLoop) = ParamStart(ParamLoop) + StepCandidate * DirectionVector(ParamLoop)
+                    If (FitSettings.FPT.FixedBound(ParamLoop) <> 0) Then
+                        FitSettings.FPT.Beta(ParamLoop) = ParamStart(ParamLoop) + StepCandidate * DirectionVector(ParamLoop)
 
                         ' The change is compared in single precision after adding FdStep. A move
                         ' too small to show is undone and counted as unchanged.
-                        If (CSng(FPT.Beta(ParamLoop) + FdStep) = CSng(ParamStart(ParamLoop) + FdStep)) Then
-                            FPT.Beta(ParamLoop) = ParamStart(ParamLoop)
+                        If (CSng(FitSettings.FPT.Beta(ParamLoop) + FdStep) = CSng(ParamStart(ParamLoop) + FdStep)) Then
+                            FitSettings.FPT.Beta(ParamLoop) = ParamStart(ParamLoop)
                             ParamsAtBound = ParamsAtBound + 1
                         End If
                     End If
@@ -298,7 +298,7 @@ ML330:
 
                 ' Stops once the unchanged count equals NumParms - NumParmsNotMasked. The
                 ' increment made for this pass is taken back.
-                If (ParamsAtBound = FPT.NumParms - FPT.NumParmsNotMasked) Then
+                If (ParamsAtBound = FitSettings.FPT.NumParms - FitSettings.FPT.NumParmsNotMasked) Then
                     IterationCounter = IterationCounter - 1
 
                     Exit Sub
@@ -312,7 +312,7 @@ ML330:
 
                 'cant compute is set in RESDR
                 Call ComputeFitStatistics()
-                If (FPT.CantCompute <> 0) Then
+                If (FitSettings.FPT.CantCompute <> 0) Then
                     ErrorMessage = ReportSettings.MessageTexts(590)
                     Exit Sub
 
@@ -321,20 +321,20 @@ ML330:
                 ' An improved sum of squares accepts the step. Parameters landing within a
                 ' relative Epsilon of a bound are marked. The upper test runs second, so it wins
                 ' when both bounds are that close.
-                If (FPT.SSError < FPT.SumSquares) Then
+                If (FitSettings.FPT.SSError < FitSettings.FPT.SumSquares) Then
                     '           CNDS from CONVNG
-                    For ParamLoop = 1 To FPT.NumParms
-                        If (FPT.FixedBound(ParamLoop) > 0) Then
+                    For ParamLoop = 1 To FitSettings.FPT.NumParms
+                        If (FitSettings.FPT.FixedBound(ParamLoop) > 0) Then
                             'UB
-                            If (FPT.Beta(ParamLoop) - BoundLower(ParamLoop) <= Epsilon _
+                            If (FitSettings.FPT.Beta(ParamLoop) - BoundLower(ParamLoop) <= Epsilon _
                             * (Math.Abs(BoundLower(ParamLoop)) + Epsilon)) Then
-                                FPT.FixedBound(ParamLoop) = -2
+                                FitSettings.FPT.FixedBound(ParamLoop) = -2
                             End If
 
                             'UU
-                            If (UpperBound(ParamLoop) - FPT.Beta(ParamLoop) <= Epsilon _
+                            If (UpperBound(ParamLoop) - FitSettings.FPT.Beta(ParamLoop) <= Epsilon _
                             * (Math.Abs(UpperBound(ParamLoop)) + Epsilon)) Then
-                                FPT.FixedBound(ParamLoop) = -1
+                                FitSettings.FPT.FixedBound(ParamLoop) = -1
                             End If
                         End If
                     Next ParamLoop

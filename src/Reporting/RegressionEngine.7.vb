@@ -13,7 +13,7 @@ Partial Friend NotInheritable Class RegressionEngine
         Values(5) = Responses(ObsIndex)
         'Compute Each Expression
         ComputeRatio()
-        Kappa = CurveFitRoutines.Transform(FitOptions.YTransNo, Psi)
+        Kappa = CurveFitRoutines.Transform(PlotParms.YTransNo, Psi)
 
         If Responses(ObsIndex) = -1.7E+308 Or Kappa = -1.7E+308 Then
             YValues(ObsIndex) = -1.7E+308
@@ -43,7 +43,7 @@ Partial Friend NotInheritable Class RegressionEngine
     Private Sub ComputeRatio()
         Tau = Solution(1)
         Zeta = 1
-        For Flag = 2 To FitOptions.NumParms
+        For Flag = 2 To PlotParms.NumParms
             Phi = 1
             ColumnCount = Flag - 1
             For RowLoop = 1 To 4
@@ -76,7 +76,7 @@ Partial Friend NotInheritable Class RegressionEngine
         ' Nothing is written unless at least one output column was assigned.
         If Group2 > 0 Or Level > 0 Or Bucket > 0 Or Slot > 0 Then
             Alt = 1
-            For ObsIndex = 1 To FitOptions.NumObs
+            For ObsIndex = 1 To PlotParms.NumObs
                 ComputeObservation()
                 ' Yield to the UI periodically so long fits stay responsive.
                 If ObsIndex Mod 100 = 0 Then ProgressReporter.DoEvents2()
@@ -114,20 +114,20 @@ Partial Friend NotInheritable Class RegressionEngine
         ' unperturbed prediction is restored from Omega.
         Psi = Omega
 
-        If RowCount <> 0 Then Psi = CurveFitRoutines.Specific_Test(FitOptions.YTransNo, Psi, FitOptions.Sgm2, FitOptions.LogSgm2)
+        If RowCount <> 0 Then Psi = CurveFitRoutines.Specific_Test(PlotParms.YTransNo, Psi, PlotParms.Sgm2, PlotParms.LogSgm2)
         If Psi <> -1.7E+308 Then
             ' Limits are Psi plus or minus TV times the standard error, taken before transforming
             ' to the reported scale.
-            ScaleFactor = FitOptions.TV * Epsilon
+            ScaleFactor = PlotParms.TV * Epsilon
             Bias = Psi + ScaleFactor
             Limit = Psi - ScaleFactor
 
-            Kappa = CurveFitRoutines.Transform(FitOptions.YTransNo, Psi)
-            Limit = CurveFitRoutines.Transform(FitOptions.YTransNo, Limit)
-            Bias = CurveFitRoutines.Transform(FitOptions.YTransNo, Bias)
+            Kappa = CurveFitRoutines.Transform(PlotParms.YTransNo, Psi)
+            Limit = CurveFitRoutines.Transform(PlotParms.YTransNo, Limit)
+            Bias = CurveFitRoutines.Transform(PlotParms.YTransNo, Bias)
             If RowCount <> 0 Then
-                Limit = CurveFitRoutines.Specific_Test(FitOptions.YTransNo, Limit, FitOptions.Sgm2, FitOptions.LogSgm2)
-                Bias = CurveFitRoutines.Specific_Test(FitOptions.YTransNo, Bias, FitOptions.Sgm2, FitOptions.LogSgm2)
+                Limit = CurveFitRoutines.Specific_Test(PlotParms.YTransNo, Limit, PlotParms.Sgm2, PlotParms.LogSgm2)
+                Bias = CurveFitRoutines.Specific_Test(PlotParms.YTransNo, Bias, PlotParms.Sgm2, PlotParms.LogSgm2)
             End If
             ' A decreasing transform reverses the limits, so swap to keep Bias as the upper limit
             ' and Limit as the lower.
@@ -145,8 +145,8 @@ Partial Friend NotInheritable Class RegressionEngine
     End Sub
 
     Private Sub ComputeStandardError()
-        If FitOptions.NumParms > 0 Then
-            For Mode = 1 To FitOptions.NumParms
+        If PlotParms.NumParms > 0 Then
+            For Mode = 1 To PlotParms.NumParms
                 Gradient(Mode) = 0
                 If ParmStatus(Mode) <> 0 Then
                     ComputeRatio()
@@ -169,25 +169,25 @@ Partial Friend NotInheritable Class RegressionEngine
             ' Variance factor is 1 + g'Jg, so Epsilon never falls below SdErr when Jacobian is
             ' positive semidefinite.
             MaxAlpha = 1
-            For Offset = 1 To FitOptions.NumParms
-                For Mode = 1 To FitOptions.NumParms
+            For Offset = 1 To PlotParms.NumParms
+                For Mode = 1 To PlotParms.NumParms
                     MaxAlpha = MaxAlpha + Gradient(Mode) * Gradient(Offset) * Jacobian(Offset, Mode)
                 Next Mode
             Next Offset
-            Epsilon = FitOptions.SdErr * Math.Sqrt(MaxAlpha)
+            Epsilon = PlotParms.SdErr * Math.Sqrt(MaxAlpha)
         Else
             ComputeRatio()
-            Omega = Psi : Epsilon = FitOptions.SdErr
+            Omega = Psi : Epsilon = PlotParms.SdErr
         End If
     End Sub
 
     Private Sub ComputeSummaryStats()
         'Perform each new calculation
-        FitOptions.SSError = 0
-        FitOptions.CantCompute = 0 : FitOptions.NumNmObs = 0 : SSTotal = 0 : Xi = 0
+        PlotParms.SSError = 0
+        PlotParms.CantCompute = 0 : PlotParms.NumNmObs = 0 : SSTotal = 0 : Xi = 0
         ' Setting SweepCount here makes ComputeResiduals store each Kappa in Weights.
         SweepCount = 1
-        For ObsIndex = 1 To FitOptions.NumObs
+        For ObsIndex = 1 To PlotParms.NumObs
             'Calculate Residual in new scale
             ComputeResiduals()
 
@@ -196,19 +196,19 @@ Partial Friend NotInheritable Class RegressionEngine
             End If
             'Calculate some statistics for the new scale.
             If XValues(ObsIndex) <> -1.7E+308 Then
-                FitOptions.NumNmObs = FitOptions.NumNmObs + 1
-                FitOptions.SSError = FitOptions.SSError + XValues(ObsIndex) * XValues(ObsIndex)
+                PlotParms.NumNmObs = PlotParms.NumNmObs + 1
+                PlotParms.SSError = PlotParms.SSError + XValues(ObsIndex) * XValues(ObsIndex)
                 Xi = Xi + Responses(ObsIndex)
                 SSTotal = SSTotal + Responses(ObsIndex) * Responses(ObsIndex)
             End If
         Next ObsIndex
         SweepCount = 0
-        If FitOptions.NumNmObs > 0 Then
+        If PlotParms.NumNmObs > 0 Then
             ' Corrected total SS is sum of y squared minus (sum y) squared over n, e.g. y=1,2,3
             ' gives 14-36/3=2, counting only non-missing residuals.
-            FitOptions.CtotalSS = SSTotal - Xi * Xi / FitOptions.NumNmObs
+            PlotParms.CtotalSS = SSTotal - Xi * Xi / PlotParms.NumNmObs
         Else
-            FitOptions.CtotalSS = 0
+            PlotParms.CtotalSS = 0
         End If
     End Sub
 
@@ -220,12 +220,12 @@ Partial Friend NotInheritable Class RegressionEngine
         ReportPrinter.AddSectionEntry(144, 15, SectionCount, Sections)
 
         StepCounter = 0 : Report.FirstSectionTitle = 1
-        For ObsIndex = 1 To FitOptions.NumObs
+        For ObsIndex = 1 To PlotParms.NumObs
             ' Tier 0 forces the column headers to be rewritten, at start and after each page
             ' break.
             If Tier = 0 Then
                 Tier = 1
-                ReportSettings.PageLayout.OutputWidth = 12 + FitOptions.NumObs
+                ReportSettings.PageLayout.OutputWidth = 12 + PlotParms.NumObs
 
                 ReportPrinter.WriteBlankLine(Report)
                 Report.TitleRuler = Rulers(1)
@@ -240,7 +240,7 @@ Partial Friend NotInheritable Class RegressionEngine
                 ReportPrinter.ApplyFormatting(Report, 1, 1)
 
                 ' Confidence level label, e.g. Alpha=0.05 gives 95.
-                TextBuffer = Format(100.0 * (1.0 - FitOptions.Alpha), StringTable.GetString(896481)) + StringTable.GetString(29085)
+                TextBuffer = Format(100.0 * (1.0 - PlotParms.Alpha), StringTable.GetString(896481)) + StringTable.GetString(29085)
 
                 ReportPrinter.Invoke(Messages(27), 0, "", 0, Messages(26), 0, Messages(29) + StringTable.GetString(50054) + TextBuffer, 0, Messages(35) + StringTable.GetString(50054) + TextBuffer, 0, Report)
                 ReportPrinter.Invoke(Messages(28), 0, ReportSettings.Columns(MaxIter), 0, Messages(34), 0, Messages(34), 0, Messages(34), 0, Messages(33), 0, Report)

@@ -142,13 +142,13 @@ Namespace Reporting
                         _rawWeights(_replicateCount) = StringTable.GetString(1109475)
                         ' Labels of up to 10 characters are printed as they are. Longer labels are
                         ' replaced by a short generated code so the column stays narrow.
-                        If Len(RegressionData.ReportData.df(ActiveSet.ActiveIndex(_rowCount)).Label) <= 10 Then
-                            _rawCodes(_replicateCount) = RegressionData.ReportData.df(ActiveSet.ActiveIndex(_rowCount)).Label
+                        If Len(RegressionData.ReportData.df(_subModel.ActiveIndex(_rowCount)).Label) <= 10 Then
+                            _rawCodes(_replicateCount) = RegressionData.ReportData.df(_subModel.ActiveIndex(_rowCount)).Label
                         Else
                             ' The subtraction binds tighter than &, so the number is computed
                             ' first and then appended. For example, ActiveIndex 5 with Intercept 1
                             ' gives the prefix string followed by "4".
-                            _rawCodes(_replicateCount) = StringTable.GetString(2606) & ActiveSet.ActiveIndex(_rowCount) - RegressionData.ReportData.Intercept
+                            _rawCodes(_replicateCount) = StringTable.GetString(2606) & _subModel.ActiveIndex(_rowCount) - RegressionData.ReportData.Intercept
                         End If
                     Next _rowCount
                     Call ReportPrinter.WriteRow(_rawWeights(1), 0, _rawWeights(2), 0, _rawWeights(3), 0, _rawWeights(4), 0, _rawWeights(5), 0, _rawWeights(6), 0, _rawWeights(7), 0, _rawWeights(8), 0, _report)

@@ -8,9 +8,9 @@ Namespace Reporting
             Mode = CellWriter.GetCount()
             Intercept = 0
             Entries = New PoissonModels.ObservationRow(Mode) {}
-            Matrix = New Double(DistributionFit.Nx1, Mode) {}
+            Matrix = New Double(CensorSettings.Nx1, Mode) {}
             Predictions = New Double(Mode) {}
-            If DistributionFit.IntervalVar > 0 Then
+            If CensorSettings.IntervalVar > 0 Then
                 Residuals = New Double(Mode) {}
             Else
                 ' Residuals needs one slot per row only when an interval column exists. It is
@@ -22,30 +22,30 @@ Namespace Reporting
             EndRow = 0
             FontIndex = 0
 
-            DistributionFit.NumRowsMissing = 0
-            DistributionFit.NumRowsFail = 0
-            DistributionFit.NumRowsCensor = 0
-            DistributionFit.NumIntCensorRows = 0
-            DistributionFit.NumLeftCensorRows = 0
-            DistributionFit.SumCensorCount = 0
-            DistributionFit.SumFailedCount = 0
-            DistributionFit.SumIntCensorCount = 0
-            DistributionFit.SumLeftCensorCount = 0
+            CensorSettings.NumRowsMissing = 0
+            CensorSettings.NumRowsFail = 0
+            CensorSettings.NumRowsCensor = 0
+            CensorSettings.NumIntCensorRows = 0
+            CensorSettings.NumLeftCensorRows = 0
+            CensorSettings.SumCensorCount = 0
+            CensorSettings.SumFailedCount = 0
+            CensorSettings.SumIntCensorCount = 0
+            CensorSettings.SumLeftCensorCount = 0
             ' Minimums start at the largest double and maximums at the most negative, so the first
             ' usable value replaces them. If no row qualifies, they keep these extremes.
-            DistributionFit.MinStress = 1.7E+308
-            DistributionFit.MaxStress = -1.7E+308
-            DistributionFit.TMax = -1.7E+308
-            DistributionFit.TMaxFail = -1.7E+308
-            DistributionFit.TMaxCensor = -1.7E+308
-            DistributionFit.TMin = 1.7E+308
-            DistributionFit.TMinFail = 1.7E+308
-            DistributionFit.TMinCensor = 1.7E+308
-            DistributionFit.TMaxICensor = -1.7E+308
-            DistributionFit.TMaxLCensor = -1.7E+308
-            DistributionFit.TMinICensor = 1.7E+308
-            DistributionFit.TMinLCensor = 1.7E+308
-            DistributionFit.Ave = New Double(CaseCount) {}
+            CensorSettings.MinStress = 1.7E+308
+            CensorSettings.MaxStress = -1.7E+308
+            CensorSettings.TMax = -1.7E+308
+            CensorSettings.TMaxFail = -1.7E+308
+            CensorSettings.TMaxCensor = -1.7E+308
+            CensorSettings.TMin = 1.7E+308
+            CensorSettings.TMinFail = 1.7E+308
+            CensorSettings.TMinCensor = 1.7E+308
+            CensorSettings.TMaxICensor = -1.7E+308
+            CensorSettings.TMaxLCensor = -1.7E+308
+            CensorSettings.TMinICensor = 1.7E+308
+            CensorSettings.TMinLCensor = 1.7E+308
+            CensorSettings.Ave = New Double(CaseCount) {}
 
             'Run through all rows one at a time in a large "For" loop
             For _pointIndex = 1 To Mode
@@ -91,14 +91,14 @@ Namespace Reporting
                         ' The raw stress is saved before the transform, so MinStress and MaxStress
                         ' stay in the original units.
                         Coefficients(EndRow) = Matrix(2, EndRow)
-                        If Coefficients(EndRow) < DistributionFit.MinStress Then
-                            DistributionFit.MinStress = Coefficients(EndRow)
+                        If Coefficients(EndRow) < CensorSettings.MinStress Then
+                            CensorSettings.MinStress = Coefficients(EndRow)
                         End If
-                        If Coefficients(EndRow) > DistributionFit.MaxStress Then
-                            DistributionFit.MaxStress = Coefficients(EndRow)
+                        If Coefficients(EndRow) > CensorSettings.MaxStress Then
+                            CensorSettings.MaxStress = Coefficients(EndRow)
                         End If
-                        If DistributionFit.StressVar > 0 Then
-                            Matrix(2, EndRow) = LikelihoodCalculator.ComputeTransformedValue(Matrix(2, EndRow), DistributionFit.StressA, DistributionFit.StressB, DistributionFit.LogFlag)
+                        If CensorSettings.StressVar > 0 Then
+                            Matrix(2, EndRow) = LikelihoodCalculator.ComputeTransformedValue(Matrix(2, EndRow), CensorSettings.StressA, CensorSettings.StressB, CensorSettings.LogFlag)
                         End If
 
                         ' Find censor, fail, and interval status
@@ -108,13 +108,13 @@ Namespace Reporting
                             OutputPath = Trim(CStr(Rows(SplitCount)))
                             If OutputPath = "" Then
                                 Entries(EndRow).CensorStatus = 1
-                            ElseIf OutputPath = DistributionFit.CFail Then
+                            ElseIf OutputPath = CensorSettings.CFail Then
                                 Entries(EndRow).CensorStatus = 1
-                            ElseIf OutputPath = DistributionFit.CRight Then
+                            ElseIf OutputPath = CensorSettings.CRight Then
                                 Entries(EndRow).CensorStatus = 0
-                            ElseIf OutputPath = DistributionFit.CLeft Then
+                            ElseIf OutputPath = CensorSettings.CLeft Then
                                 Entries(EndRow).CensorStatus = 2
-                            ElseIf OutputPath = DistributionFit.CInterval Then
+                            ElseIf OutputPath = CensorSettings.CInterval Then
                                 Entries(EndRow).CensorStatus = 3
                             Else
                                 Entries(EndRow).CensorStatus = 1
@@ -142,8 +142,8 @@ Namespace Reporting
                         End If
 
                         If Entries(EndRow).CensorStatus = 3 AndAlso HeightPixels = 0 Then
-                            If DistributionFit.IntervalVar > 0 Then
-                                Variance = CDbl(Rows(DistributionFit.IntervalVar))
+                            If CensorSettings.IntervalVar > 0 Then
+                                Variance = CDbl(Rows(CensorSettings.IntervalVar))
                                 If Variance = 0 Then Variance = Coefficient
                                 ' If the upper bound is zero after the substitution, the row is
                                 ' reclassified as left censored. It then skips the interval
@@ -200,65 +200,65 @@ Namespace Reporting
                         Samples(EndRow) = Bias
 
                         If HeightPixels = 0 Then
-                            If DistributionFit.TMax < Predictions(EndRow) Then
-                                DistributionFit.TMax = Predictions(EndRow)
+                            If CensorSettings.TMax < Predictions(EndRow) Then
+                                CensorSettings.TMax = Predictions(EndRow)
                             End If
-                            If DistributionFit.TMin > Predictions(EndRow) Then
-                                DistributionFit.TMin = Predictions(EndRow)
+                            If CensorSettings.TMin > Predictions(EndRow) Then
+                                CensorSettings.TMin = Predictions(EndRow)
                             End If
 
                             ' Sort responses into fail, censor, left censor, or interval censor
                             Select Case Entries(EndRow).CensorStatus
                                 Case 0
-                                    DistributionFit.NumRowsCensor += 1
-                                    DistributionFit.SumCensorCount = DistributionFit.SumCensorCount + Bias
-                                    If DistributionFit.TMaxCensor < Predictions(EndRow) Then DistributionFit.TMaxCensor = Predictions(EndRow)
-                                    If DistributionFit.TMinCensor > Predictions(EndRow) Then DistributionFit.TMinCensor = Predictions(EndRow)
+                                    CensorSettings.NumRowsCensor += 1
+                                    CensorSettings.SumCensorCount = CensorSettings.SumCensorCount + Bias
+                                    If CensorSettings.TMaxCensor < Predictions(EndRow) Then CensorSettings.TMaxCensor = Predictions(EndRow)
+                                    If CensorSettings.TMinCensor > Predictions(EndRow) Then CensorSettings.TMinCensor = Predictions(EndRow)
                                 Case 1
-                                    DistributionFit.NumRowsFail += 1
-                                    For LastIndex = 1 To DistributionFit.Nx1
+                                    CensorSettings.NumRowsFail += 1
+                                    For LastIndex = 1 To CensorSettings.Nx1
                                         ' Ave collects count-weighted sums over failure, left and
                                         ' interval rows only. For example, counts 2 and 3 with
                                         ' values 10 and 20 sum to 80, and after the division below
                                         ' the mean is 80 / 5 = 16.
-                                        DistributionFit.Ave(LastIndex) = DistributionFit.Ave(LastIndex) + Bias * Rows(Values(LastIndex).VarNo)
+                                        CensorSettings.Ave(LastIndex) = CensorSettings.Ave(LastIndex) + Bias * Rows(Values(LastIndex).VarNo)
                                     Next
-                                    DistributionFit.SumFailedCount = DistributionFit.SumFailedCount + Bias
-                                    If DistributionFit.TMaxFail < Predictions(EndRow) Then DistributionFit.TMaxFail = Predictions(EndRow)
-                                    If DistributionFit.TMinFail > Predictions(EndRow) Then DistributionFit.TMinFail = Predictions(EndRow)
+                                    CensorSettings.SumFailedCount = CensorSettings.SumFailedCount + Bias
+                                    If CensorSettings.TMaxFail < Predictions(EndRow) Then CensorSettings.TMaxFail = Predictions(EndRow)
+                                    If CensorSettings.TMinFail > Predictions(EndRow) Then CensorSettings.TMinFail = Predictions(EndRow)
                                 Case 2
-                                    DistributionFit.NumLeftCensorRows += 1
-                                    For LastIndex = 1 To DistributionFit.Nx1
-                                        DistributionFit.Ave(LastIndex) = DistributionFit.Ave(LastIndex) + Bias * Rows(Values(LastIndex).VarNo)
+                                    CensorSettings.NumLeftCensorRows += 1
+                                    For LastIndex = 1 To CensorSettings.Nx1
+                                        CensorSettings.Ave(LastIndex) = CensorSettings.Ave(LastIndex) + Bias * Rows(Values(LastIndex).VarNo)
                                     Next
-                                    DistributionFit.SumLeftCensorCount = DistributionFit.SumLeftCensorCount + Bias
-                                    If DistributionFit.TMaxLCensor < Predictions(EndRow) Then DistributionFit.TMaxLCensor = Predictions(EndRow)
-                                    If DistributionFit.TMinLCensor > Predictions(EndRow) Then DistributionFit.TMinLCensor = Predictions(EndRow)
+                                    CensorSettings.SumLeftCensorCount = CensorSettings.SumLeftCensorCount + Bias
+                                    If CensorSettings.TMaxLCensor < Predictions(EndRow) Then CensorSettings.TMaxLCensor = Predictions(EndRow)
+                                    If CensorSettings.TMinLCensor > Predictions(EndRow) Then CensorSettings.TMinLCensor = Predictions(EndRow)
                                 Case 3
-                                    DistributionFit.NumIntCensorRows += 1
-                                    For LastIndex = 1 To DistributionFit.Nx1
-                                        DistributionFit.Ave(LastIndex) = DistributionFit.Ave(LastIndex) + Bias * Rows(Values(LastIndex).VarNo)
+                                    CensorSettings.NumIntCensorRows += 1
+                                    For LastIndex = 1 To CensorSettings.Nx1
+                                        CensorSettings.Ave(LastIndex) = CensorSettings.Ave(LastIndex) + Bias * Rows(Values(LastIndex).VarNo)
                                     Next
-                                    DistributionFit.SumIntCensorCount = DistributionFit.SumIntCensorCount + Bias
-                                    If DistributionFit.TMaxICensor < Predictions(EndRow) Then DistributionFit.TMaxICensor = Predictions(EndRow)
-                                    If DistributionFit.TMinICensor > Predictions(EndRow) Then DistributionFit.TMinICensor = Predictions(EndRow)
-                                    If DistributionFit.TMaxICensor < Residuals(EndRow) Then DistributionFit.TMaxICensor = Residuals(EndRow)
-                                    If DistributionFit.TMinICensor > Residuals(EndRow) Then DistributionFit.TMinICensor = Residuals(EndRow)
+                                    CensorSettings.SumIntCensorCount = CensorSettings.SumIntCensorCount + Bias
+                                    If CensorSettings.TMaxICensor < Predictions(EndRow) Then CensorSettings.TMaxICensor = Predictions(EndRow)
+                                    If CensorSettings.TMinICensor > Predictions(EndRow) Then CensorSettings.TMinICensor = Predictions(EndRow)
+                                    If CensorSettings.TMaxICensor < Residuals(EndRow) Then CensorSettings.TMaxICensor = Residuals(EndRow)
+                                    If CensorSettings.TMinICensor > Residuals(EndRow) Then CensorSettings.TMinICensor = Residuals(EndRow)
                                     ' The interval lower bound also widens the overall range. Its
                                     ' upper bound was already checked against TMax and TMin above.
-                                    If DistributionFit.TMax < Residuals(EndRow) Then DistributionFit.TMax = Residuals(EndRow)
-                                    If DistributionFit.TMin > Residuals(EndRow) Then DistributionFit.TMin = Residuals(EndRow)
+                                    If CensorSettings.TMax < Residuals(EndRow) Then CensorSettings.TMax = Residuals(EndRow)
+                                    If CensorSettings.TMin > Residuals(EndRow) Then CensorSettings.TMin = Residuals(EndRow)
                             End Select
                         Else
                             ' A row that passed the X check but has an unusable time or count
                             ' still holds its EndRow slot, with its time set to -1.7E+308. It is
                             ' counted both here and in FontIndex, so NumRowsMissing covers dropped
                             ' and kept-but-unusable rows.
-                            DistributionFit.NumRowsMissing += 1
+                            CensorSettings.NumRowsMissing += 1
                             FontIndex += 1
                         End If
                     Else
-                        DistributionFit.NumRowsMissing += 1
+                        CensorSettings.NumRowsMissing += 1
                     End If
                 End If
             Next
@@ -267,32 +267,32 @@ Namespace Reporting
 
             ' Both checks exit before the arrays are trimmed, so the arrays keep their full Mode
             ' size when there are too few rows.
-            If EndRow < DistributionFit.Nx1 Then
+            If EndRow < CensorSettings.Nx1 Then
                 ReportHeader = Labels2(15)
                 Exit Sub
             End If
 
             ' If "summarized" data is included in the data, then we still need to check to make sure there are
             ' enough total records before continuing.
-            If (DistributionFit.NumRowsFail + DistributionFit.NumIntCensorRows + DistributionFit.NumLeftCensorRows) < DistributionFit.Nx1 Then
+            If (CensorSettings.NumRowsFail + CensorSettings.NumIntCensorRows + CensorSettings.NumLeftCensorRows) < CensorSettings.Nx1 Then
                 ReportHeader = Labels2(15)
                 Exit Sub
             End If
 
             ' Divide Ave array by the total count
-            Slope = DistributionFit.SumFailedCount + DistributionFit.SumIntCensorCount + DistributionFit.SumLeftCensorCount
+            Slope = CensorSettings.SumFailedCount + CensorSettings.SumIntCensorCount + CensorSettings.SumLeftCensorCount
             ' This guard avoids dividing by zero when every counted row carried zero weight.
             If Slope > 0 Then
-                For LastIndex = 1 To DistributionFit.Nx1
-                    DistributionFit.Ave(LastIndex) = DistributionFit.Ave(LastIndex) / Slope
+                For LastIndex = 1 To CensorSettings.Nx1
+                    CensorSettings.Ave(LastIndex) = CensorSettings.Ave(LastIndex) / Slope
                 Next
             End If
 
             ' Dimension the arrays to the rows used
             ReDim Preserve Entries(EndRow)
-            ReDim Preserve Matrix(DistributionFit.Nx1, EndRow)
+            ReDim Preserve Matrix(CensorSettings.Nx1, EndRow)
             ReDim Preserve Predictions(EndRow)
-            If DistributionFit.IntervalVar > 0 Then
+            If CensorSettings.IntervalVar > 0 Then
                 ReDim Preserve Residuals(EndRow)
             End If
             ReDim Preserve Samples(EndRow)
@@ -303,7 +303,7 @@ Namespace Reporting
             End If
             ' The relative-time spec is read against TMax, so it must run after all rows have been
             ' scanned. A blank spec is replaced by the default first.
-            SpecParser.ParseRangeSpec(Plots(11).ParagraphValues(0), DistributionFit.TMax, DistributionFit.NumRelTimes, DistributionFit.RelTimes)
+            SpecParser.ParseRangeSpec(Plots(11).ParagraphValues(0), CensorSettings.TMax, CensorSettings.NumRelTimes, CensorSettings.RelTimes)
         End Sub
     End Class
 End Namespace
