@@ -1,0 +1,26 @@
+Namespace Reporting
+''' <summary>The F and t functions the regression reports call under these names.</summary>
+Module StatMath
+
+    ''' <summary>F quantile at the lower-tail probability p.</summary>
+    Function EMTest(ByVal p As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
+        Return NormalDistribution.FInverse(p, df1, df2)
+    End Function
+
+    ''' <summary>Noncentral F distribution function.</summary>
+    Function ProbEM(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double, ByVal lambda As Double) As Double
+        Return NormalDistribution.NoncentralFProb(f, df1, df2, lambda)
+    End Function
+
+    ''' <summary>F distribution function.</summary>
+    Function ComputeRatio(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
+        Return NormalDistribution.ComputeRatio(f, df1, df2)
+    End Function
+
+    ''' <summary>t quantile at the lower-tail probability p.</summary>
+    Function Difference(ByVal p As Double, ByVal df As Double) As Double
+        Return NormalDistribution.Difference(p, df)
+    End Function
+
+End Module
+End Namespace
