@@ -1,0 +1,31 @@
+Namespace Reporting
+''' <summary>
+''' The criteria SmoothingOptimizer.MinimizeBrent minimizes over one smoothing constant: the mean
+''' squared one-step-ahead error of simple exponential smoothing of y(1..n), as differences
+''' (additive) or relative to the forecast (multiplicative). The season length is not used.
+''' </summary>
+Module ObjectiveFunctions
+
+    Function AdditiveError(ByVal n As Integer, ByVal alpha As Double, ByVal seasonLength As Integer, ByVal y() As Double) As Double
+        Return SmoothingError(n, alpha, y, False)
+    End Function
+
+    Function MultiplicativeError(ByVal n As Integer, ByVal alpha As Double, ByVal seasonLength As Integer, ByVal y() As Double) As Double
+        Return SmoothingError(n, alpha, y, True)
+    End Function
+
+    Private Function SmoothingError(ByVal n As Integer, ByVal alpha As Double, ByVal y() As Double, ByVal relative As Boolean) As Double
+        If n < 2 Then Return 0
+        Dim level As Double = y(1)
+        Dim total As Double = 0
+        For i As Integer = 2 To n
+            Dim e As Double = y(i) - level
+            If relative AndAlso level <> 0 Then e /= level
+            total += e * e
+            level += alpha * (y(i) - level)
+        Next
+        Return total / (n - 1)
+    End Function
+
+End Module
+End Namespace
