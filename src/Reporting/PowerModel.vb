@@ -40,6 +40,10 @@ Partial Module PowerModel
 
     <Serializable()> Structure WilcoxonType
         Dim HypoProb As Double
+        ''' <summary>Signed-rank sum, its normal score and two-sided probability (Charting.WilcoxonTest).</summary>
+        Dim Statistic As Double
+        Dim Z As Double
+        Dim Prob As Double
     End Structure
 
 End Module

@@ -87,7 +87,7 @@ Partial Friend NotInheritable Class Results
         Dim NumRows As Integer
         Dim NumSubjects As Integer
         Dim NumVars1 As Integer
-        Dim WmfName1 As String
+        Dim WmfName1() As String
         Dim X As GSMoments
         Dim Y As GSMoments
         Dim ZCIAlpha As Double

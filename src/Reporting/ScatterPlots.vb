@@ -56,6 +56,8 @@ Partial Module ScatterPlots
         Dim Ref As RefStructure
         Dim Scale As Integer
         Dim ScaleOpposite As Double
+        ''' <summary>The side the axis is drawn at: 0 left, 1 right, 2 top, 3 bottom.</summary>
+        Dim Slot As Integer
         Dim Slope As Double
         Dim TickMajor As GridParmsType
         Dim TickMinor As GridParmsType
@@ -903,8 +905,8 @@ Partial Module ScatterPlots
         Dim ShowAxis() As Double
         Dim ShowLegend As Integer
         Dim Slope() As Double
-        Dim Title1() As String
-        Dim Title2() As String
+        Dim Title1() As Integer
+        Dim Title2() As Integer
         Dim VertDirection As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
@@ -922,8 +924,8 @@ Partial Module ScatterPlots
             If Min IsNot Nothing Then cloned.Min = CType(Min.Clone, Double())
             If ShowAxis IsNot Nothing Then cloned.ShowAxis = CType(ShowAxis.Clone, Double())
             If Slope IsNot Nothing Then cloned.Slope = CType(Slope.Clone, Double())
-            If Title1 IsNot Nothing Then cloned.Title1 = CType(Title1.Clone, String())
-            If Title2 IsNot Nothing Then cloned.Title2 = CType(Title2.Clone, String())
+            If Title1 IsNot Nothing Then cloned.Title1 = CType(Title1.Clone, Integer())
+            If Title2 IsNot Nothing Then cloned.Title2 = CType(Title2.Clone, Integer())
             Return cloned
         End Function
 
@@ -1282,7 +1284,7 @@ Partial Module ScatterPlots
         Dim RefLab() As String
         Dim RefValue() As Integer
         Dim [Type] As Integer
-        Dim XMajor() As Integer
+        Dim XMajor() As Double
         Dim XMinor() As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
@@ -1290,7 +1292,7 @@ Partial Module ScatterPlots
             cloned.Label = CType(Label.Clone, TextLineStructure)
             If RefLab IsNot Nothing Then cloned.RefLab = CType(RefLab.Clone, String())
             If RefValue IsNot Nothing Then cloned.RefValue = CType(RefValue.Clone, Integer())
-            If XMajor IsNot Nothing Then cloned.XMajor = CType(XMajor.Clone, Integer())
+            If XMajor IsNot Nothing Then cloned.XMajor = CType(XMajor.Clone, Double())
             If XMinor IsNot Nothing Then cloned.XMinor = CType(XMinor.Clone, Double())
             Return cloned
         End Function
@@ -1337,7 +1339,7 @@ Partial Module ScatterPlots
         Dim MeanLineRadius As Double
         Dim MeanLines As ActiveLineStructure
         Dim MeanSymbolRadius As Double
-        Dim MeanSymbols As Double
+        Dim MeanSymbols As SymbolGroupsStructure
         Dim Meta As MetaType
         Dim MFName As String
         Dim NumExtraLines As Double
@@ -1374,7 +1376,7 @@ Partial Module ScatterPlots
         Dim ShowReferenceCircleLabels As Integer
         Dim ShowReferenceCircleMajorTickmarks As Integer
         Dim ShowReferenceCircleMinorTickmarks As Integer
-        Dim Symbols() As SymType
+        Dim Symbols As SymbolGroupsStructure
 
         ''' <summary>
         ''' Starting values for a rose plot: four axes, the legend, titles, plot data and layout reset,
@@ -1395,7 +1397,9 @@ Partial Module ScatterPlots
             ReDim ExtraLines(0) : ReDim ExtraLineAddEnds(0) : NumExtraLines = 0
             ReDim GridLine1(1) : ReDim GridLine2(1)
             ReDim Order(0) : NumOrder = 0
-            ReDim Symbols(0)
+            Symbols.Defaults(1, FENBEFEN.Enums._ObjectNumType.Group, FENBEFEN.Enums._ObjectFormatSource.Group, 0, System.Drawing.Color.Black, 100, 0, 400, 100)
+            Symbols.ShowSymbols = 1
+            MeanSymbols.Defaults(1, FENBEFEN.Enums._ObjectNumType.Group, FENBEFEN.Enums._ObjectFormatSource.Group, 2, System.Drawing.Color.Red, 100, 0, 500, 100)
             Legend.Reset()
             Labs.Reset()
             PD.Reset()
@@ -1553,6 +1557,7 @@ Partial Module ScatterPlots
         Dim Group() As SymbolStructure
         Dim NumRefs As Integer
         Dim Ref() As SymbolRefType
+        Dim ShowSymbols As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
             Dim cloned As SymbolGroupsStructure = Me
@@ -1615,6 +1620,8 @@ Partial Module ScatterPlots
         Dim PcntSize As Integer
         Dim Radius As Double
         Dim Shape As SymbolShapeType
+        ''' <summary>The name of the group the symbol stands for.</summary>
+        Dim Text As String
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
             Dim cloned As SymbolStructure = Me

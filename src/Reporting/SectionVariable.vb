@@ -838,6 +838,8 @@ Partial Friend NotInheritable Class SectionVariable
         Dim ErrFlag As Integer
         Dim G() As T2GroupType
         Dim MCSamples As Integer
+        ''' <summary>Randomization probability of T2O over MCSamples samples (Charting.ReportT2).</summary>
+        Dim MCProb As Double
         Dim NG As Integer
         Dim Nobs As Integer
         Dim NumXs As Integer
