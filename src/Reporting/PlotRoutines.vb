@@ -1,8 +1,9 @@
 Namespace Reporting
 ''' <summary>
-''' Plot setup of the curve-fit procedures: their plot parameters and residual plots.
+''' Plot setup of the curve-fit procedures: their plot parameters and residual plots. A class of
+''' shared members, so that its BuildScatterPlot leaves the procedures' own of that name alone.
 ''' </summary>
-Module PlotRoutines
+Friend NotInheritable Class PlotRoutines
 
     Private Const Missing As Double = -1.7E+308
 
@@ -10,7 +11,7 @@ Module PlotRoutines
     ''' Plot parameters with no plots yet and room for 99 inputs: their terms (Add, Inn, Mult),
     ''' labels, plot indexes and transforms.
     ''' </summary>
-    Sub InitPlotParams(ByRef parms As FitModels.FnPlotParmsType)
+    Shared Sub InitPlotParams(ByRef parms As FitModels.FnPlotParmsType)
         ReDim parms.Add(99)
         ReDim parms.Inn(99)
         ReDim parms.Mult(99)
@@ -33,7 +34,7 @@ Module PlotRoutines
     ''' values, leaving out missing ones, with the plot settings in cells(specRow) and the editing
     ''' choice in cells(editRow).
     ''' </summary>
-    Sub BuildScatterPlot(ByVal kind As Integer, ByVal specRow As Integer, ByVal editRow As Integer, ByVal numObs As Integer, ByRef numPlots As Integer, ByVal rawValues() As Double, ByVal transformedValues() As Double, ByVal rawResiduals() As Double, ByVal transformedResiduals() As Double, ByRef fileNames() As String, ByRef parms As FitModels.FnPlotParmsType, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
+    Shared Sub BuildScatterPlot(ByVal kind As Integer, ByVal specRow As Integer, ByVal editRow As Integer, ByVal numObs As Integer, ByRef numPlots As Integer, ByVal rawValues() As Double, ByVal transformedValues() As Double, ByVal rawResiduals() As Double, ByVal transformedResiduals() As Double, ByRef fileNames() As String, ByRef parms As FitModels.FnPlotParmsType, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
         Dim raw As Boolean = parms.DataType = 1
         Dim xValues() As Double = If(raw, rawValues, transformedValues)
         Dim yValues() As Double = If(raw, rawResiduals, transformedResiduals)
@@ -68,5 +69,5 @@ Module PlotRoutines
         If sp.NumRows > 0 Then PlotWriter2.WritePlot(sp, points, numPlots, fileNames, cells(specRow).ParagraphValues(0), panel)
     End Sub
 
-End Module
+End Class
 End Namespace

@@ -73,8 +73,8 @@ Module PlotWriter2
     ''' group names under Labels.G when there is more than one group. Rows missing X or Y, or of
     ''' frequency 0, are left out; connected joins each group's points in X order.
     ''' </summary>
-    Friend Sub DrawScatterPlot(ByVal sp As ScatterPlots.SpInParmsType, ByVal data() As ScatterPlots.PlotArrayType, ByVal connected As Boolean)
-        DrawXYPlot(sp, data, connected, False)
+    Friend Sub DrawScatterPlot(ByVal sp As ScatterPlots.SpInParmsType, ByVal data() As ScatterPlots.PlotArrayType, ByVal connected As Boolean, Optional ByVal curve As Func(Of Integer, Double, Double) = Nothing)
+        DrawXYPlot(sp, data, connected, False, curve)
     End Sub
 
     ''' <summary>
@@ -82,10 +82,10 @@ Module PlotWriter2
     ''' from blue at the lowest Z to red at the highest, with the axes and titles of a scatter plot.
     ''' </summary>
     Friend Sub DrawContourPlot(ByVal sp As ScatterPlots.SpInParmsType, ByVal data() As ScatterPlots.PlotArrayType)
-        DrawXYPlot(sp, data, False, True)
+        DrawXYPlot(sp, data, False, True, Nothing)
     End Sub
 
-    Private Sub DrawXYPlot(ByVal sp As ScatterPlots.SpInParmsType, ByVal data() As ScatterPlots.PlotArrayType, ByVal connected As Boolean, ByVal contour As Boolean)
+    Private Sub DrawXYPlot(ByVal sp As ScatterPlots.SpInParmsType, ByVal data() As ScatterPlots.PlotArrayType, ByVal connected As Boolean, ByVal contour As Boolean, ByVal curve As Func(Of Integer, Double, Double))
         If data Is Nothing Then Exit Sub
         Dim plot As ScatterPlots.ScatterPlotType
         Dim numRows As Integer = Math.Min(sp.NumRows, data.Length - 1)
@@ -190,6 +190,7 @@ Module PlotWriter2
                     For Each point As PointF In points
                         PlotShapeDrawer.PlotSymbol(symbol, point.X, point.Y, g)
                     Next
+                    If curve IsNot Nothing Then DrawCurve(group, curve, plot.Axis(3), plot.Axis(0), Color.FromArgb(symbol.Fill.Color), g)
                 Next
                 If plot.Legend.ShowLegend <> 0 Then
                     PlotShapeDrawer.DrawRect(0, plot.Legend.Fill, plot.Legend.Left, plot.Legend.Left + plot.Legend.Width, plot.Legend.Top, plot.Legend.Top + plot.Legend.Height, g)
@@ -198,6 +199,27 @@ Module PlotWriter2
                     LegendDrawer.GroupEntries(3, plot.Legend, sp.GroupName, symbols, Nothing, g)
                 End If
             End Using
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Draws the curve of a group across the X axis range, in 200 steps, leaving gaps where it is
+    ''' missing or off the Y axis range.
+    ''' </summary>
+    Private Sub DrawCurve(ByVal group As Integer, ByVal curve As Func(Of Integer, Double, Double), ByVal xAxis As ScatterPlots.AxisParmsType, ByVal yAxis As ScatterPlots.AxisParmsType, ByVal lineColor As Color, ByRef g As Graphics)
+        Dim points As New List(Of PointF)
+        Using pen As New Pen(lineColor, 1.5F)
+            For i As Integer = 0 To 200
+                Dim x As Double = xAxis.Ref.Minimum + (xAxis.Ref.Maximum - xAxis.Ref.Minimum) * i / 200
+                Dim y As Double = curve(group, x)
+                If y = Missing OrElse y < Math.Min(yAxis.Ref.Minimum, yAxis.Ref.Maximum) OrElse y > Math.Max(yAxis.Ref.Minimum, yAxis.Ref.Maximum) Then
+                    If points.Count > 1 Then g.DrawLines(pen, points.ToArray())
+                    points.Clear()
+                    Continue For
+                End If
+                points.Add(New PointF(CSng(x * xAxis.Slope + xAxis.Intercept), CSng(y * yAxis.Slope + yAxis.Intercept)))
+            Next
+            If points.Count > 1 Then g.DrawLines(pen, points.ToArray())
         End Using
     End Sub
 
