@@ -250,7 +250,7 @@ Partial Public NotInheritable Class PanelFrm
         ' same column as the child.
         For i = 1 To _visibleFieldCount
             Select Case Model.KindFor(CType(ControlDefs(_visibleFieldIndexes(i)).ControlType, Enums._ButtonType))
-                Case ButtonMetrics.ButtonCategory.Extended
+                Case ButtonMetrics.ButtonCategory.Wrapped
                     For j = 1 To _visibleFieldCount
                         If _visibleFieldIndexes(j) = ControlDefs(_visibleFieldIndexes(i)).ParentField Then
                             StringGroup(j) = StringGroup(i)

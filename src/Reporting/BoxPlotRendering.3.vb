@@ -1,3 +1,4 @@
+Imports DrawingTypes = Reporting.ScatterPlots
 Namespace Reporting
 
     Partial Module BoxPlotRendering

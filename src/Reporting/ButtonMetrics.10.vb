@@ -622,6 +622,10 @@ Partial Module ButtonMetrics
         ''' </summary>
         Disabled = 0
         Enabled = 1
+        Standard = 2
+        Variable = 3
+        Indicator = 4
+        ErrorLimits = 5
     End Enum
 
     Public Enum ButtonCategory
@@ -648,7 +652,7 @@ Partial Module ButtonMetrics
 
     Public Structure TableNote
 
-        Public Items() As Integer
+        Public Ids() As Integer
 
     End Structure
 
