@@ -193,7 +193,7 @@ Partial Module BoxPlotRendering
 		Implements System.ICloneable
 		Dim Version As Integer
 		Dim InString As String
-		Dim PlotSettings As SpInParmsType
+		Dim SPL As SpInParmsType
 		Dim XYData() As PlotArrayType
 		Dim YMinMax As MinMaxType
 		Friend Function Clone() As Object Implements System.ICloneable.Clone
@@ -205,10 +205,10 @@ Partial Module BoxPlotRendering
 			result.Version = Version
 			' Strings are immutable, so sharing the reference is enough.
 			result.InString = InString
-			tmpObj = PlotSettings.Clone
+			tmpObj = SPL.Clone
 			' If Clone returns Nothing, the copy gets the type's default value instead of failing
 			' the cast.
-			result.PlotSettings = If(tmpObj Is Nothing, Nothing, DirectCast(tmpObj, SpInParmsType))
+			result.SPL = If(tmpObj Is Nothing, Nothing, DirectCast(tmpObj, SpInParmsType))
 			' A missing XYData stays Nothing in the copy; otherwise the copy gets the same upper
 			' bound and each element is cloned on its own.
 			If (Not XYData Is Nothing) Then

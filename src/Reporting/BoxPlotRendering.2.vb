@@ -10,7 +10,7 @@ Namespace Reporting
 Partial Module BoxPlotRendering
 
     ''' <summary>
-    ''' Renders one box plot into the metafile named in BoxParm.PlotSettings.MetaFileName. It
+    ''' Renders one box plot into the metafile named in BoxParm.SPL.MetaFileName. It
     ''' returns early when that metafile cannot be opened or when the worker reports cancellation.
     ''' Either early return also skips the label finalization at the end, so FinalizeLayout runs
     ''' only after every ordered object has been drawn.
@@ -83,11 +83,11 @@ Partial Module BoxPlotRendering
         'Initialize Variables
         Call bp.ClearStructures()
 
-        If FileHelper.GetLength(BoxParm.PlotSettings.MetaFileName) <> 0 Then Call FileHelper.Convert(BoxParm.PlotSettings.MetaFileName)
+        If FileHelper.GetLength(BoxParm.SPL.MetaFileName) <> 0 Then Call FileHelper.Convert(BoxParm.SPL.MetaFileName)
 
         'Initialize Graphics Variables
-        bp.ProcDataInputType = BoxParm.PlotSettings.ProcDataInputType
-        bp.MFName = BoxParm.PlotSettings.MetaFileName
+        bp.ProcDataInputType = BoxParm.SPL.ProcDataInputType
+        bp.MFName = BoxParm.SPL.MetaFileName
         Call bp.Meta.Initialize(bp.PD.Orientation)
 
         Call bp.PD.Initialize()
@@ -172,26 +172,26 @@ Partial Module BoxPlotRendering
                 Call AxisDrawer.CopyAxisParameters(bp.Meta.LoNum, bp.Axis(bp.Meta.LoNum))
                 Call AxisDrawer.CopyAxisParameters(bp.Meta.HiNum, bp.Axis(bp.Meta.HiNum))
 
-                bp.BD.NumGroups = MathHelper.ComputeLength(BoxParm.PlotSettings.NumGroups, 1)
-                bp.BD.NumGrp1s = MathHelper.ComputeLength(BoxParm.PlotSettings.NumGrp1s, 1)
-                bp.BD.NumGrp2s = MathHelper.ComputeLength(BoxParm.PlotSettings.NumGrp2s, 1)
+                bp.BD.NumGroups = MathHelper.ComputeLength(BoxParm.SPL.NumGroups, 1)
+                bp.BD.NumGrp1s = MathHelper.ComputeLength(BoxParm.SPL.NumGrp1s, 1)
+                bp.BD.NumGrp2s = MathHelper.ComputeLength(BoxParm.SPL.NumGrp2s, 1)
 
                 ReDim bp.BD.GroupName(bp.BD.NumGroups)
                 ReDim bp.BD.Grp1Name(bp.BD.NumGrp1s)
                 ReDim bp.BD.Grp2Name(bp.BD.NumGrp2s)
 
                 For z = 1 To bp.BD.NumGroups
-                    bp.BD.GroupName(z) = BoxParm.PlotSettings.GroupName(z)
+                    bp.BD.GroupName(z) = BoxParm.SPL.GroupName(z)
                 Next z
                 For z = 1 To bp.BD.NumGrp1s
-                    bp.BD.Grp1Name(z) = BoxParm.PlotSettings.Grp1Name(z)
+                    bp.BD.Grp1Name(z) = BoxParm.SPL.Grp1Name(z)
                 Next z
                 For z = 1 To bp.BD.NumGrp2s
-                    bp.BD.Grp2Name(z) = BoxParm.PlotSettings.Grp2Name(z)
+                    bp.BD.Grp2Name(z) = BoxParm.SPL.Grp2Name(z)
                 Next z
 
-                bp.PD.NumGroups = BoxParm.PlotSettings.NumGroups
-                NumRows = BoxParm.PlotSettings.NumRows
+                bp.PD.NumGroups = BoxParm.SPL.NumGroups
+                NumRows = BoxParm.SPL.NumRows
                 CountY = 0
                 ReDim BoxData(NumRows)
 
@@ -223,7 +223,7 @@ Partial Module BoxPlotRendering
 
                 ' The Y extremes are tracked and ApplyAxisScaling is run only when this is not a
                 ' Page2 initialization and the layout is not custom.
-                If BoxParm.PlotSettings.GraphicsInitType <> _GraphicsInitType.Page2Init Then
+                If BoxParm.SPL.GraphicsInitType <> _GraphicsInitType.Page2Init Then
                     If bp.Ex.Custom = False Then
                         FreqHoldup = True
                     End If
@@ -232,7 +232,7 @@ Partial Module BoxPlotRendering
 
 #Region " Load Data"
 
-                For z = 1 To BoxParm.PlotSettings.NumRows
+                For z = 1 To BoxParm.SPL.NumRows
                     ' Rows with a frequency of zero or less are skipped entirely.
                     If BoxParm.XYData(z).F > 0 Then
                         Call PlotWriter2.ProcessCellData(BoxParm.XYData(z).Grp1, MaxNumHoriz, Min2XData, Max2XData, XValue, OutOfAxisRange)
@@ -274,13 +274,13 @@ Partial Module BoxPlotRendering
                                     .Text = BoxParm.XYData(z).Text
                                     .YScaled = AxisUtil.ScaleVariable(.Y, bp.Axis(bp.Meta.LoNum).Scale, bp.Axis(bp.Meta.LoNum).LogBaseId)
 
-                                    Select Case BoxParm.PlotSettings.ProcDataInputType
+                                    Select Case BoxParm.SPL.ProcDataInputType
                                         ' Only the HiLo input types carry error values. NoError
                                         ' and ConstantError both read UserDelta, while
                                         ' AbsoluteError reads the upper and lower bounds through
                                         ' the same UserDelta variable.
                                         Case _ProcDataInputType.HiLoBaseBoxX, _ProcDataInputType.HiLoBaseBoxY, _ProcDataInputType.HiLoBoxX, _ProcDataInputType.HiLoBoxY
-                                            Select Case BoxParm.PlotSettings.YErrorInputType
+                                            Select Case BoxParm.SPL.YErrorInputType
                                                 Case _UserErrorInputType.NoError
                                                     Call PlotWriter2.ProcessCellData(BoxParm.XYData(z).ErrY.UserDelta, MaxNumVert, Min2YData, Max2YData, UserDelta, YOutOfRange)
                                                     .ErrY.UserDelta = UserDelta
@@ -331,17 +331,17 @@ Partial Module BoxPlotRendering
                 ReDim Preserve NumTempIndex(CountY)
                 ReDim Preserve NumTempStore(CountY)
 
-                If FreqHoldup Then Call ApplyAxisScaling(bp.PD.N, MinYData, MaxYData, bp.Axis(bp.Meta.LoNum), BoxData, BoxParm.PlotSettings.ProcDataInputType)
+                If FreqHoldup Then Call ApplyAxisScaling(bp.PD.N, MinYData, MaxYData, bp.Axis(bp.Meta.LoNum), BoxData, BoxParm.SPL.ProcDataInputType)
 
-                Select Case BoxParm.PlotSettings.ProcDataInputType
+                Select Case BoxParm.SPL.ProcDataInputType
                     Case _ProcDataInputType.HiLoBaseBoxX, _ProcDataInputType.HiLoBaseBoxY, _ProcDataInputType.HiLoBoxX, _ProcDataInputType.HiLoBoxY
-                        Call PrepareErrorBarData(BoxParm.PlotSettings.YErrorInputType, bp, BoxData, YVals, ErrUpper, ErrLower, YOrder, GroupStart, BoxLabels, Summaries)
+                        Call PrepareErrorBarData(BoxParm.SPL.YErrorInputType, bp, BoxData, YVals, ErrUpper, ErrLower, YOrder, GroupStart, BoxLabels, Summaries)
                         Call DetermineMinAndMaxOfDataSet(MaxYData2, MinYData2, bp, YVals, ErrUpper, ErrLower, YOrder)
 
                         ' With no error input on a Page2 initialization, the error-bar line is
                         ' turned off.
-                        If BoxParm.PlotSettings.YErrorInputType = _UserErrorInputType.NoError Then
-                            If BoxParm.PlotSettings.GraphicsInitType = _GraphicsInitType.Page2Init Then bp.ErrBar.ShowLine = _BooleanType.FalseBoolean
+                        If BoxParm.SPL.YErrorInputType = _UserErrorInputType.NoError Then
+                            If BoxParm.SPL.GraphicsInitType = _GraphicsInitType.Page2Init Then bp.ErrBar.ShowLine = _BooleanType.FalseBoolean
                         End If
 
                     Case Else
@@ -388,7 +388,7 @@ Partial Module BoxPlotRendering
                         NumTempIndex(z) = NumTempStore(SortIndex(z))
                     Next z
                     bp.HP.N = CountY
-                    bp.HP.NumGroups = BoxParm.PlotSettings.NumGroups
+                    bp.HP.NumGroups = BoxParm.SPL.NumGroups
                     bp.HP.Bound1 = bp.Meta.AxisLoc(0)
                     bp.HP.Bound2 = bp.Meta.AxisLoc(1)
                 End If
@@ -459,27 +459,27 @@ Partial Module BoxPlotRendering
                 End If
 
                 If bp.PlotType = PlotKind.Second Then
-                    Call DetermineDiffsAxis(BoxParm.PlotSettings.ProcDataInputType, BoxParm.PlotSettings.YErrorInputType, bp.ErrBar, BoxParm.PlotSettings.GraphicsInitType, BoxParm.PlotSettings.Labels)
+                    Call DetermineDiffsAxis(BoxParm.SPL.ProcDataInputType, BoxParm.SPL.YErrorInputType, bp.ErrBar, BoxParm.SPL.GraphicsInitType, BoxParm.SPL.Labels)
                 End If
 #End Region
 #Region "Label Layout"
-                Call PlotWriter2.AdjustLabel(bp.Axis(bp.Meta.HiGrp).Label, BoxParm.PlotSettings)
-                Call PlotWriter2.AdjustLabel(bp.Axis(bp.Meta.LoGrp).Label, BoxParm.PlotSettings)
-                Call PlotWriter2.AdjustLabel(bp.Axis(bp.Meta.LoNum).Label, BoxParm.PlotSettings)
-                Call PlotWriter2.AdjustLabel(bp.Axis(bp.Meta.HiNum).Label, BoxParm.PlotSettings)
-                Call PlotWriter2.AdjustLabel(bp.Labs.Title1(aHort1), BoxParm.PlotSettings)
-                Call PlotWriter2.AdjustLabel(bp.Labs.Title2(aHort1), BoxParm.PlotSettings)
-                Call PlotWriter2.AdjustLabel(bp.Labs.Title1(aHortHi), BoxParm.PlotSettings)
-                Call PlotWriter2.AdjustLabel(bp.Labs.Title2(aHortHi), BoxParm.PlotSettings)
-                Call PlotWriter2.AdjustLabel(bp.Labs.Title1(aVert1), BoxParm.PlotSettings)
-                Call PlotWriter2.AdjustLabel(bp.Labs.Title2(aVert1), BoxParm.PlotSettings)
-                Call PlotWriter2.AdjustLabel(bp.Labs.Title1(aVert2), BoxParm.PlotSettings)
-                Call PlotWriter2.AdjustLabel(bp.Labs.Title2(aVert2), BoxParm.PlotSettings)
+                Call PlotWriter2.AdjustLabel(bp.Axis(bp.Meta.HiGrp).Label, BoxParm.SPL)
+                Call PlotWriter2.AdjustLabel(bp.Axis(bp.Meta.LoGrp).Label, BoxParm.SPL)
+                Call PlotWriter2.AdjustLabel(bp.Axis(bp.Meta.LoNum).Label, BoxParm.SPL)
+                Call PlotWriter2.AdjustLabel(bp.Axis(bp.Meta.HiNum).Label, BoxParm.SPL)
+                Call PlotWriter2.AdjustLabel(bp.Labs.Title1(aHort1), BoxParm.SPL)
+                Call PlotWriter2.AdjustLabel(bp.Labs.Title2(aHort1), BoxParm.SPL)
+                Call PlotWriter2.AdjustLabel(bp.Labs.Title1(aHortHi), BoxParm.SPL)
+                Call PlotWriter2.AdjustLabel(bp.Labs.Title2(aHortHi), BoxParm.SPL)
+                Call PlotWriter2.AdjustLabel(bp.Labs.Title1(aVert1), BoxParm.SPL)
+                Call PlotWriter2.AdjustLabel(bp.Labs.Title2(aVert1), BoxParm.SPL)
+                Call PlotWriter2.AdjustLabel(bp.Labs.Title1(aVert2), BoxParm.SPL)
+                Call PlotWriter2.AdjustLabel(bp.Labs.Title2(aVert2), BoxParm.SPL)
                 For z = 1 To bp.Labs.NumComments
-                    Call PlotWriter2.AdjustLabel(bp.Labs.Comments(z), BoxParm.PlotSettings)
+                    Call PlotWriter2.AdjustLabel(bp.Labs.Comments(z), BoxParm.SPL)
                 Next z
-                Call PlotWriter2.AdjustLabel(bp.Legend.Label, BoxParm.PlotSettings)
-                Call PlotWriter2.AdjustLabel(bp.Legend.Label2, BoxParm.PlotSettings)
+                Call PlotWriter2.AdjustLabel(bp.Legend.Label, BoxParm.SPL)
+                Call PlotWriter2.AdjustLabel(bp.Legend.Label2, BoxParm.SPL)
 
                 If Worker.CancellationPending Then
                     Exit Sub
@@ -493,8 +493,8 @@ Partial Module BoxPlotRendering
                     Call PlotWriter2.FormatYAxis(.Axis(.Meta.HiNum))
                 End With
 
-                Call SetupAxisScale(bp.NumFactors, bp.Axis(bp.Meta.HiGrp), BoxParm.PlotSettings, g, False)
-                Call SetupAxisScale(bp.NumFactors, bp.Axis(bp.Meta.LoGrp), BoxParm.PlotSettings, g, False)
+                Call SetupAxisScale(bp.NumFactors, bp.Axis(bp.Meta.HiGrp), BoxParm.SPL, g, False)
+                Call SetupAxisScale(bp.NumFactors, bp.Axis(bp.Meta.LoGrp), BoxParm.SPL, g, False)
                 ' These final ranges feed SizeStuff below.
                 bp.Meta.Max(aBoxLong) = bp.Axis(bp.Meta.HiGrp).Ref.Maximum
                 bp.Meta.Min(aBoxLong) = bp.Axis(bp.Meta.HiGrp).Ref.Minimum

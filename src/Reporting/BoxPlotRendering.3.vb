@@ -14,7 +14,7 @@ Namespace Reporting
             Dim MinX, MaxX As Double
 
             'Zero label.
-            plot.PlotSettings.Labels.Clear()
+            plot.SPL.Labels.Clear()
 
             MinX = 3
             MaxX = 118
@@ -23,7 +23,7 @@ Namespace Reporting
             Dim yValues As Double()
             ' This branches on the plot setting. The inputType argument is only passed on to
             ' ApplyAxisScaling.
-            Select Case plot.PlotSettings.ProcDataInputType
+            Select Case plot.SPL.ProcDataInputType
                 Case FENBEFEN.Enums._ProcDataInputType.SpeedOfSound, FENBEFEN.Enums._ProcDataInputType.SpeedOfSoundUS
                     ' Element 0 is never read because the row loop starts at 1. The only value
                     ' used is (118 - 3) / 2 = 57.5.
@@ -41,35 +41,35 @@ Namespace Reporting
             End Select
 
 
-            plot.PlotSettings.NumGrp1s = MathHelper.ComputeLength(limits.NumGroups, 1)
-            plot.PlotSettings.NumGrp2s = MathHelper.ComputeLength(limits.NumSubGroups, 1)
+            plot.SPL.NumGrp1s = MathHelper.ComputeLength(limits.NumGroups, 1)
+            plot.SPL.NumGrp2s = MathHelper.ComputeLength(limits.NumSubGroups, 1)
 
-            plot.PlotSettings.NumGroups = plot.PlotSettings.NumGrp1s * plot.PlotSettings.NumGrp2s
-            plot.PlotSettings.NumRows = plot.PlotSettings.NumGroups * limits.NumPointsPerGroup
+            plot.SPL.NumGroups = plot.SPL.NumGrp1s * plot.SPL.NumGrp2s
+            plot.SPL.NumRows = plot.SPL.NumGroups * limits.NumPointsPerGroup
 
-            ku = plot.PlotSettings.NumGroups
-            ReDim plot.PlotSettings.GroupName(ku)
+            ku = plot.SPL.NumGroups
+            ReDim plot.SPL.GroupName(ku)
             For h = 1 To ku
-                plot.PlotSettings.GroupName(h) = StringTable.GetString(60665) & CStr(h)
+                plot.SPL.GroupName(h) = StringTable.GetString(60665) & CStr(h)
             Next h
-            ReDim plot.PlotSettings.Grp1Name(limits.NumGroups)
+            ReDim plot.SPL.Grp1Name(limits.NumGroups)
             ' The group 1 label text depends on whether there is only one subgroup.
-            If plot.PlotSettings.NumGrp2s = 1 Then
+            If plot.SPL.NumGrp2s = 1 Then
                 For grpNo = 1 To limits.NumGroups
-                    plot.PlotSettings.Grp1Name(grpNo) = StringTable.GetString(419043) & CStr(grpNo)
+                    plot.SPL.Grp1Name(grpNo) = StringTable.GetString(419043) & CStr(grpNo)
                 Next grpNo
             Else
                 For grpIdx = 1 To limits.NumGroups
-                    plot.PlotSettings.Grp1Name(grpIdx) = StringTable.GetString(566364) & CStr(grpIdx)
+                    plot.SPL.Grp1Name(grpIdx) = StringTable.GetString(566364) & CStr(grpIdx)
                 Next grpIdx
             End If
-            ReDim plot.PlotSettings.Grp2Name(limits.NumSubGroups)
+            ReDim plot.SPL.Grp2Name(limits.NumSubGroups)
             For i = 1 To limits.NumSubGroups
-                plot.PlotSettings.Grp2Name(i) = StringTable.GetString(566371) & CStr(i)
+                plot.SPL.Grp2Name(i) = StringTable.GetString(566371) & CStr(i)
             Next i
 
             ' Rows are filled from 1 to NumRows, and index 0 stays empty.
-            ReDim plot.XYData(plot.PlotSettings.NumRows)
+            ReDim plot.XYData(plot.SPL.NumRows)
             Dim rowno = 0
             Dim groupNo = 0
             For grp1 = 1 To limits.NumGroups
@@ -90,7 +90,7 @@ Namespace Reporting
                             .Text = rowno.ToString
                         End With
 
-                        Select Case plot.PlotSettings.ProcDataInputType
+                        Select Case plot.SPL.ProcDataInputType
                             Case FENBEFEN.Enums._ProcDataInputType.SpeedOfSound, FENBEFEN.Enums._ProcDataInputType.SpeedOfSoundUS
                                 '5% error bars
                                 plot.XYData(rowno).ErrY.UserDelta = plot.XYData(rowno).Y / 20

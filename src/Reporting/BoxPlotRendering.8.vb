@@ -17,24 +17,24 @@ Namespace Reporting
             ' The note box is read through the property named by string 43708, appended to and
             ' assigned back through the same name.
             RichTextBox = CType(CallByName(inobject, StringTable.GetString(43708), CallType.Get), System.Windows.Forms.RichTextBox)
-            NoteWriter.AppendText(RichTextBox, Temp.PlotSettings.OutMsg)
+            NoteWriter.AppendText(RichTextBox, Temp.SPL.OutMsg)
             CallByName(inobject, StringTable.GetString(43708), CallType.Let, RichTextBox)
 
             'interactive plot dialog
-            If Temp.PlotSettings.NumRows > 0 Then
+            If Temp.SPL.NumRows > 0 Then
                 ' The counter is raised before ReDim Preserve, so the new name lands at the new
                 ' upper bound and earlier names are kept. Slot 0 stays unused on the first call.
                 NMetaFiles = NMetaFiles + 1
                 ReDim Preserve MetaFileStrArray(NMetaFiles)
                 MetaFileStrArray(NMetaFiles) = FileHelper.BuildFileName(StringTable.GetString(566628), StringTable.GetString(566434))
-                Temp.PlotSettings.MetaFileName = MetaFileStrArray(NMetaFiles)
+                Temp.SPL.MetaFileName = MetaFileStrArray(NMetaFiles)
                 ' The dialog opens only when interactive editing is on and the run is not in batch
                 ' mode. Batch runs go straight to drawing with the stored command.
-                If (Not Temp.PlotSettings.EditInteractive = 0) And Not ReportSettings.IsBatchMode Then
+                If (Not Temp.SPL.EditInteractive = 0) And Not ReportSettings.IsBatchMode Then
                     BoxPlotForm = AppContext.ActiveDocument.GetBoxPlotForm()
-                    AppContext.ActiveDocument.GetBoxPlotForm().ProcDataInputType = CType(Temp.PlotSettings.ProcDataInputType, _ProcDataInputType)
-                    AppContext.ActiveDocument.GetBoxPlotForm().FormType = Temp.PlotSettings.Formtype
-                    BoxPlotForm.Temp.PlotSettings = CType(Temp.PlotSettings.Clone(), ScatterPlots.SpInParmsType)
+                    AppContext.ActiveDocument.GetBoxPlotForm().ProcDataInputType = CType(Temp.SPL.ProcDataInputType, _ProcDataInputType)
+                    AppContext.ActiveDocument.GetBoxPlotForm().FormType = Temp.SPL.Formtype
+                    BoxPlotForm.Temp.SPL = CType(Temp.SPL.Clone(), ScatterPlots.SpInParmsType)
                     BoxPlotForm.Temp.InString = CStr(Data.Cmd(0))
                     BoxPlotForm.Temp.XYData = CType(Temp.XYData.Clone(), ScatterPlots.PlotArrayType())
                     Dim DialogResult As System.Windows.Forms.DialogResult = AppContext.ActiveDocument.GetBoxPlotForm().ShowDialog()
@@ -51,7 +51,7 @@ Namespace Reporting
                 ' A new worker is created for each plot and passed to DrawBoxPlot.
                 BW = New System.ComponentModel.BackgroundWorker
 
-                BoxPlot.PreparePlot(Temp.PlotSettings.Formtype, CType(Temp.PlotSettings.ProcDataInputType, _ProcDataInputType), CStr(Data.Cmd(0)))
+                BoxPlot.PreparePlot(Temp.SPL.Formtype, CType(Temp.SPL.ProcDataInputType, _ProcDataInputType), CStr(Data.Cmd(0)))
                 Call DrawBoxPlot(Temp, BoxPlot, BW)
             End If
 
