@@ -204,8 +204,8 @@ Partial Friend NotInheritable Class AnalysisReport
 		End If
 
 
-		ReDim Parameters2.ReportData.VariableLabels(Parameters2.totalVars)
-		Parameters2.ReportData.VariableLabels(0) = StringTable.GetString(387269)
+		ReDim Parameters2.ReportData.VLab(Parameters2.totalVars)
+		Parameters2.ReportData.VLab(0) = StringTable.GetString(387269)
 		' The target and Z variables are reset before the labels and Readings below are built from
 		' Vars.
 		CellWriter.ResetFactor(Parameters2.ReportData.Vars(Parameters2.targetVarIndex))
@@ -216,7 +216,7 @@ Partial Friend NotInheritable Class AnalysisReport
 		ReDim Readings(Parameters2.totalVars)
 		Flag = 0
 		For ItemIndex = 1 To Parameters2.totalVars
-			Parameters2.ReportData.VariableLabels(ItemIndex) = ColumnWriter.FormatFactor(Parameters2.ReportData.Vars(ItemIndex),MinDepth,0)
+			Parameters2.ReportData.VLab(ItemIndex) = ColumnWriter.FormatFactor(Parameters2.ReportData.Vars(ItemIndex),MinDepth,0)
 			Readings(ItemIndex) = CType(Parameters2.ReportData.Vars(ItemIndex).Var.Clone(),DataTypes.ValueType)
 			If ItemIndex = Parameters2.targetVarIndex Then
 				Readings(ItemIndex).InternalType = FENBEFEN.Enums._InternalType.TextOrNumeric
@@ -319,10 +319,10 @@ Partial Friend NotInheritable Class AnalysisReport
 
 
 		' One label per target category; index 0 is unused.
-		ReDim _rowLabels(Parameters2.ReportData.Categories(0).NumC)
+		ReDim _rowLabels(Parameters2.ReportData.Cat(0).NumC)
 
-		For ItemIndex = 1 To Parameters2.ReportData.Categories(0).NumC
-			_rowLabels(ItemIndex) = CellWriter.ComputeLabel(Parameters2.ReportData.Categories(0).C(ItemIndex),Covariates(1),MaxDepth,0,"",Payload)
+		For ItemIndex = 1 To Parameters2.ReportData.Cat(0).NumC
+			_rowLabels(ItemIndex) = CellWriter.ComputeLabel(Parameters2.ReportData.Cat(0).C(ItemIndex),Covariates(1),MaxDepth,0,"",Payload)
 		Next ItemIndex
 
 
@@ -330,7 +330,7 @@ Partial Friend NotInheritable Class AnalysisReport
 
 		HeTestKind.PageTitle.Line1a = StringTable.GetString(1108213)
 
-		HeTestKind.PageTitle.Line1b = Parameters2.ReportData.VariableLabels(Parameters2.targetVarIndex) & StringTable.GetString(37189) & Parameters2.ReportData.Vars(Parameters2.targetVarIndex).Ref & StringTable.GetString(36888)
+		HeTestKind.PageTitle.Line1b = Parameters2.ReportData.VLab(Parameters2.targetVarIndex) & StringTable.GetString(37189) & Parameters2.ReportData.Vars(Parameters2.targetVarIndex).Ref & StringTable.GetString(36888)
 
 		If Parameters2.numInteractions > 0 Then
 			HeTestKind.PageTitle.Line2a = StringTable.GetString(569377)

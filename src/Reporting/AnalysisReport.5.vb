@@ -35,11 +35,11 @@ Partial Friend NotInheritable Class AnalysisReport
             Case 8
                 ' Cases 8 to 10 append the target variable label and the last row label to the
                 ' heading. This requires TargetVarIndex and MaxRows to be valid indexes.
-                ReportPrinter.WriteSectionHeader(StringTable.GetString(1109047) & Parameters2.ReportData.VariableLabels(Parameters2.TargetVarIndex) & StringTable.GetString(567839) & _rowLabels(MaxRows), "", 0, HeTestKind)
+                ReportPrinter.WriteSectionHeader(StringTable.GetString(1109047) & Parameters2.ReportData.VLab(Parameters2.TargetVarIndex) & StringTable.GetString(567839) & _rowLabels(MaxRows), "", 0, HeTestKind)
             Case 9
-                ReportPrinter.WriteSectionHeader(StringTable.GetString(1109086) & Parameters2.ReportData.VariableLabels(Parameters2.TargetVarIndex) & StringTable.GetString(567839) & _rowLabels(MaxRows), "", 0, HeTestKind)
+                ReportPrinter.WriteSectionHeader(StringTable.GetString(1109086) & Parameters2.ReportData.VLab(Parameters2.TargetVarIndex) & StringTable.GetString(567839) & _rowLabels(MaxRows), "", 0, HeTestKind)
             Case 10
-                ReportPrinter.WriteSectionHeader(StringTable.GetString(1109153) & Parameters2.ReportData.VariableLabels(Parameters2.TargetVarIndex) & StringTable.GetString(567839) & _rowLabels(MaxRows), "", 0, HeTestKind)
+                ReportPrinter.WriteSectionHeader(StringTable.GetString(1109153) & Parameters2.ReportData.VLab(Parameters2.TargetVarIndex) & StringTable.GetString(567839) & _rowLabels(MaxRows), "", 0, HeTestKind)
             Case 14
                 ReportPrinter.WriteSectionHeader(StringTable.GetString(1109218), "", 0, HeTestKind)
             Case 15
@@ -65,8 +65,8 @@ Partial Friend NotInheritable Class AnalysisReport
                 ' Each call passes six cell and flag pairs laid out on the ruler just applied. The
                 ' group columns are the fifth and sixth cells.
                 ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(844446), 0, Entries(1), 0, Entries(2), 0, HeTestKind)
-                ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(844446), 0, Parameters2.ReportData.VariableLabels(Parameters2.TargetVarIndex), 0, Entries(3), 0, Entries(3), 0, HeTestKind)
-                ReportPrinter.Invoke(StringTable.GetString(553675), 0, Parameters2.ReportData.VariableLabels(Parameters2.TargetVarIndex), 0, Parameters2.ReportData.VariableLabels(Parameters2.TargetVarIndex), 0, StringTable.GetString(351974), 0, Entries(4), 0, Entries(4), 0, HeTestKind)
+                ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(844446), 0, Parameters2.ReportData.VLab(Parameters2.TargetVarIndex), 0, Entries(3), 0, Entries(3), 0, HeTestKind)
+                ReportPrinter.Invoke(StringTable.GetString(553675), 0, Parameters2.ReportData.VLab(Parameters2.TargetVarIndex), 0, Parameters2.ReportData.VLab(Parameters2.TargetVarIndex), 0, StringTable.GetString(351974), 0, Entries(4), 0, Entries(4), 0, HeTestKind)
                 ' Formatting is set back to 0, 0 only after the rows are written, which undoes the
                 ' 1, 1 applied for the title.
                 ReportPrinter.ApplyFormatting(HeTestKind, 0, 0)
@@ -79,7 +79,7 @@ Partial Friend NotInheritable Class AnalysisReport
                 Attributes = New Object(7) {}
                 Attributes(1) = StringTable.GetString(553675)
                 Entries(2) = StringTable.GetString(804620)
-                Attributes(2) = Parameters2.ReportData.VariableLabels(Parameters2.TargetVarIndex)
+                Attributes(2) = Parameters2.ReportData.VLab(Parameters2.TargetVarIndex)
                 ' PageSize starts at 2 and is raised before each use, so categories fill columns 3
                 ' to 7. The arrays end at index 7, so a range of more than five values throws
                 ' IndexOutOfRangeException. An empty range leaves columns 3 to 7 as Nothing.
@@ -96,7 +96,7 @@ Partial Friend NotInheritable Class AnalysisReport
                     End If
                     ' Category labels come from the first categories entry, indexed directly by
                     ' the loop counter.
-                    Attributes(PageSize) = Parameters2.ReportData.Categories(0).C(IterationCount)
+                    Attributes(PageSize) = Parameters2.ReportData.Cat(0).C(IterationCount)
                 Next IterationCount
                 ReportPrinter.WriteRow(Options(1), 0, Options(2), 0, Options(3), 0, Options(4), 0, Options(5), 0, Options(6), 0, Options(7), 0, HeTestKind)
                 ReportPrinter.WriteRow(Entries(1), 0, Entries(2), 0, Entries(3), 0, Entries(4), 0, Entries(5), 0, Entries(6), 0, Entries(7), 0, HeTestKind)
@@ -111,7 +111,7 @@ Partial Friend NotInheritable Class AnalysisReport
                 Attributes = New Object(8) {}
                 Attributes(1) = StringTable.GetString(553675)
                 Entries(2) = StringTable.GetString(804620)
-                Attributes(2) = Parameters2.ReportData.VariableLabels(Parameters2.TargetVarIndex)
+                Attributes(2) = Parameters2.ReportData.VLab(Parameters2.TargetVarIndex)
                 Entries(3) = StringTable.GetString(803074)
                 Attributes(3) = StringTable.GetString(57007)
                 Entries(5) = StringTable.GetString(950567)
@@ -131,7 +131,7 @@ Partial Friend NotInheritable Class AnalysisReport
                 Attributes = New Object(8) {}
                 Attributes(1) = StringTable.GetString(553675)
                 Entries(2) = StringTable.GetString(804620)
-                Attributes(2) = Parameters2.ReportData.VariableLabels(Parameters2.TargetVarIndex)
+                Attributes(2) = Parameters2.ReportData.VLab(Parameters2.TargetVarIndex)
                 ' PageSize starts at 1 and steps by 2, so terms land in columns 3, 5 and 7, and
                 ' the even columns stay Nothing as spacers. The arrays end at index 8, so a fourth
                 ' iteration would write index 9 and throw.
@@ -160,7 +160,7 @@ Partial Friend NotInheritable Class AnalysisReport
                 Attributes = New Object(8) {}
                 Attributes(1) = StringTable.GetString(553675)
                 Entries(2) = StringTable.GetString(804620)
-                Attributes(2) = Parameters2.ReportData.VariableLabels(Parameters2.TargetVarIndex)
+                Attributes(2) = Parameters2.ReportData.VLab(Parameters2.TargetVarIndex)
                 Entries(3) = StringTable.GetString(863917)
                 Attributes(3) = StringTable.GetString(863924)
                 Options(5) = StringTable.GetString(1109488)
@@ -183,7 +183,7 @@ Partial Friend NotInheritable Class AnalysisReport
                 Attributes = New Object(8) {}
                 Attributes(1) = StringTable.GetString(553675)
                 Entries(2) = StringTable.GetString(804620)
-                Attributes(2) = Parameters2.ReportData.VariableLabels(Parameters2.TargetVarIndex)
+                Attributes(2) = Parameters2.ReportData.VLab(Parameters2.TargetVarIndex)
                 Entries(3) = StringTable.GetString(863917)
                 Attributes(3) = StringTable.GetString(863924)
                 Options(5) = StringTable.GetString(950567)

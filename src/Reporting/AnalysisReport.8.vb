@@ -75,7 +75,7 @@ Namespace Reporting
                                         ' A PredGroup of zero or less has no category label, so an
                                         ' empty string is written in that column instead.
                                         If .PredGroup > 0 Then
-                                            Call CellWriter.WriteLabel(Parameters2.ReportData.Categories(0).C(.PredGroup), [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol)
+                                            Call CellWriter.WriteLabel(Parameters2.ReportData.Cat(0).C(.PredGroup), [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol)
                                         Else
                                             Dim S As String = ""
                                             Call CellWriter.WriteText(S, [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol)

@@ -23,7 +23,7 @@ Partial Friend NotInheritable Class AnalysisState
 					ReDim SecondaryCoxModel.XDNum(_model.DataSet.NumXs)
 					i = 0
 					For VInsert = 1 To _model.DataSet.NumXs
-						If _model.DataSet.Entries(VInsert).Term <> BestT Then
+						If _model.DataSet.df(VInsert).Term <> BestT Then
 							i += 1
 							SecondaryCoxModel.XDNum(i) = VInsert
 						End If

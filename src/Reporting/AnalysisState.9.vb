@@ -32,8 +32,8 @@ Partial Friend NotInheritable Class AnalysisState
             dataIndex = _coxModel.XDNum(j)
             found = False
             ' A term is reported only if none of its variables is the target variable.
-            For varIndex As Integer = 1 To _model.DataSet.Entries(dataIndex).NumVars
-                varId = _model.DataSet.Entries(dataIndex).VarId(varIndex)
+            For varIndex As Integer = 1 To _model.DataSet.df(dataIndex).NumVars
+                varId = _model.DataSet.df(dataIndex).VarId(varIndex)
                 If _model.DataSet.Vars(varId).Var.VarNo = _targetVarNo Then
                     found = True
                     Exit For
@@ -83,7 +83,7 @@ Partial Friend NotInheritable Class AnalysisState
                     ReportPrinter.ApplyFormatting(Heterogeneity, 0, 0)
                 End If
                 Iterations = Iterations + 1
-                _rowValues(1) = _model.DataSet.Entries(dataIndex).Label
+                _rowValues(1) = _model.DataSet.df(dataIndex).Label
                 _rowValues(2) = ValueFormatter.FormatValue(_coxModel.B(j), _labels(1))
                 ' Abs keeps Sqrt from returning NaN when the variance diagonal comes out slightly
                 ' negative.

@@ -70,7 +70,7 @@ Namespace Reporting
                                             ' category. The cell gets empty text instead of a
                                             ' category label.
                                             If .PredGroup > 0 Then
-                                                CellWriter.WriteCategory(Data.ReportData.Categories(0).C(.PredGroup), TrialCount, Data.Store.SV(Width).FCol)
+                                                CellWriter.WriteCategory(Data.ReportData.Cat(0).C(.PredGroup), TrialCount, Data.Store.SV(Width).FCol)
                                             Else
                                                 Dim emptyText As String = ""
                                                 CellWriter.WriteEmptyText(emptyText, TrialCount, Data.Store.SV(Width).FCol)

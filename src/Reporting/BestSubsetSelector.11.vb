@@ -20,7 +20,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
 	        For CategoryIndex = 1 To Data.GroupCount
 	            If CategoryIndex <> Data.ReferenceCategory Then
 	                Call ReportPrinter.ApplyFormatting(Report, 1, 1)
-	                Call ReportPrinter.WriteCells(StringTable.GetString(1114128) & Data.ReportData.Vars(Data.ResponseVar).VarName & StringTable.GetString(567839) & Data.ReportData.Categories(0).C(CategoryIndex), 0, Report)
+	                Call ReportPrinter.WriteCells(StringTable.GetString(1114128) & Data.ReportData.Vars(Data.ResponseVar).VarName & StringTable.GetString(567839) & Data.ReportData.Cat(0).C(CategoryIndex), 0, Report)
 	                ' Formatting goes back to (0, 0) after the heading cell so that the category
 	                ' name, and everything after the loop, is not written in the heading format.
 	                Call ReportPrinter.ApplyFormatting(Report, 0, 0)

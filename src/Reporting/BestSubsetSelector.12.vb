@@ -46,7 +46,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
         Iteration = 1
         Do While Iteration <= DisplayMode
             If Iteration < DisplayMode Then
-                CellText = CStr(Data.ReportData.Categories(0).C(Iteration))
+                CellText = CStr(Data.ReportData.Cat(0).C(Iteration))
             Else
                 CellText = StringTable.GetString(553682)
             End If
@@ -89,7 +89,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
         ColumnIndex2 = 1
         Do While ColumnIndex2 <= NumColumns
             If ColumnIndex2 < NumColumns Then
-                CellValues(1, ColumnIndex2) = Data.ReportData.Categories(0).C(ColumnIndex2)
+                CellValues(1, ColumnIndex2) = Data.ReportData.Cat(0).C(ColumnIndex2)
             Else
                 CellValues(1, ColumnIndex2) = StringTable.GetString(553682)
             End If

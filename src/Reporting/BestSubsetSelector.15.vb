@@ -25,7 +25,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
                 CategoryLabel = LineNames(4)
         End Select
         ' The title joins the model-type name with the response variable's label and its Ref.
-        CategoryLabel = CategoryLabel & StringTable.GetString(1150833) & Data.ReportData.VariableLabels(Data.ResponseIndex) & StringTable.GetString(567839) & Data.ReportData.Vars(Data.ResponseIndex).Ref & StringTable.GetString(36888)
+        CategoryLabel = CategoryLabel & StringTable.GetString(1150833) & Data.ReportData.VLab(Data.ResponseIndex) & StringTable.GetString(567839) & Data.ReportData.Vars(Data.ResponseIndex).Ref & StringTable.GetString(36888)
 
         ReportPrinter.WriteTitle2(CategoryLabel, 0, Report)
         ReportPrinter.ApplyTabStops(Rulers(3), Report)

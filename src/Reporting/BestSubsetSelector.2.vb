@@ -151,8 +151,8 @@ Partial Friend NotInheritable Class BestSubsetSelector
             GoTo ERRS
         End If
         ' Slot 0 exists only in the labels array and holds a fixed label.
-        ReDim Data.ReportData.VariableLabels(Data.NVarD1)
-        Data.ReportData.VariableLabels(0) = StringTable.GetString(387269)
+        ReDim Data.ReportData.VLab(Data.NVarD1)
+        Data.ReportData.VLab(0) = StringTable.GetString(387269)
         CellWriter.AllocateLabel(Data.ReportData.Vars(Data.NAllVD1))
         For Width = 1 To Data.NumX2Vars
             CellWriter.AllocateLabel(Data.ReportData.Vars(Data.NXVars + Width))
@@ -160,7 +160,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
         ReDim Values(Data.NVarD1)
         IterationLimit = 0
         For Width = 1 To Data.NVarD1
-            Data.ReportData.VariableLabels(Width) = ColumnWriter.FormatFactor(Data.ReportData.Vars(Width), HeaderCount, 0)
+            Data.ReportData.VLab(Width) = ColumnWriter.FormatFactor(Data.ReportData.Vars(Width), HeaderCount, 0)
             Values(Width) = CType(Data.ReportData.Vars(Width).Var.Clone(), DataTypes.ValueType)
             ' The response slot is always treated as TextOrNumeric.
             If Width = Data.NAllVD1 Then Values(Width).InternalType = FENBEFEN.Enums._InternalType.TextOrNumeric

@@ -22,7 +22,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
         ReDim Arguments(IterationLimit)
         DisplayHeight = 0
         ReDim Observations(Data.Summary.Total)
-        ReDim Data.ReportData.Categories(Data.CatVarCount)
+        ReDim Data.ReportData.Cat(Data.CatVarCount)
         Data.GroupCount = 0
         For TrialCount = 1 To Data.Summary.Total
             ' Every 20 rows the UI is pumped and progress is written to the notes.
@@ -74,7 +74,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
                         ' The response level is coded only when both response and frequency are
                         ' present; otherwise CI(0) stays 0.
                         If Version = 0 And EndIndex = 0 Then
-                            Call LogLinearModelHelpers.AddUniqueObject(Arguments(Data.ReportData.Vars(Data.YColumn).Var.VarNo), Data.ReportData.Vars(Data.YColumn).Var.DataType, Data.ReportData.Categories(0).NumC, Data.ReportData.Categories(0).C, Observations(DisplayHeight).CI(0))
+                            Call LogLinearModelHelpers.AddUniqueObject(Arguments(Data.ReportData.Vars(Data.YColumn).Var.VarNo), Data.ReportData.Vars(Data.YColumn).Var.DataType, Data.ReportData.Cat(0).NumC, Data.ReportData.Cat(0).C, Observations(DisplayHeight).CI(0))
                         Else
                             .CI(0) = 0
                         End If
@@ -125,7 +125,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
                         If Data.CatVarCount > 0 Then
                             For LastIndex = 1 To Data.CatVarCount
                                 ItemCount = LastIndex + Data.XVarCount
-                                Call LogLinearModelHelpers.AddUniqueObject(Arguments(Data.ReportData.Vars(ItemCount).Var.VarNo), Data.ReportData.Vars(ItemCount).Var.DataType, Data.ReportData.Categories(LastIndex).NumC, Data.ReportData.Categories(LastIndex).C, Observations(DisplayHeight).CI(LastIndex))
+                                Call LogLinearModelHelpers.AddUniqueObject(Arguments(Data.ReportData.Vars(ItemCount).Var.VarNo), Data.ReportData.Vars(ItemCount).Var.DataType, Data.ReportData.Cat(LastIndex).NumC, Data.ReportData.Cat(LastIndex).C, Observations(DisplayHeight).CI(LastIndex))
                             Next
                         End If
                     End With
@@ -143,15 +143,15 @@ Partial Friend NotInheritable Class BestSubsetSelector
         End If
         ' A response with a single observed level gets a second level 0, which is marked as the
         ' reference.
-        If Data.ReportData.Categories(0).NumC < 2 Then
-            ReDim Preserve Data.ReportData.Categories(0).C(2)
-            Data.ReportData.Categories(0).NumC = 2
-            Data.ReportData.Categories(0).C(2) = 0
+        If Data.ReportData.Cat(0).NumC < 2 Then
+            ReDim Preserve Data.ReportData.Cat(0).C(2)
+            Data.ReportData.Cat(0).NumC = 2
+            Data.ReportData.Cat(0).C(2) = 0
             Data.ReportData.Vars(Data.YColumn).Ref = 0
             Data.ReportData.Vars(Data.YColumn).RefFlag = 1
         End If
-        Data.GroupCount = Data.ReportData.Categories(0).NumC
-        If Data.ReportData.Categories(0).NumC < 2 Then
+        Data.GroupCount = Data.ReportData.Cat(0).NumC
+        If Data.ReportData.Cat(0).NumC < 2 Then
             Data.ErrorMessage = StringTable.GetString(1108545)
             Exit Sub
         End If
@@ -159,13 +159,13 @@ Partial Friend NotInheritable Class BestSubsetSelector
             ' Variances holds each column's minimum and Means its maximum, so equal values mean
             ' the variable is constant.
             If Variances(Width) = Means(Width) Then
-                Data.ErrorMessage = StringTable.GetString(1108614) & Data.ReportData.VariableLabels(Width) & StringTable.GetString(1108691)
+                Data.ErrorMessage = StringTable.GetString(1108614) & Data.ReportData.VLab(Width) & StringTable.GetString(1108691)
                 Exit Sub
             End If
         Next
         For Width = 0 To Data.CatVarCount
-            If Data.ReportData.Categories(Width).NumC < 2 Then
-                Data.ErrorMessage = StringTable.GetString(148286) & Data.ReportData.VariableLabels(Width + Data.XVarCount) & StringTable.GetString(1108716)
+            If Data.ReportData.Cat(Width).NumC < 2 Then
+                Data.ErrorMessage = StringTable.GetString(148286) & Data.ReportData.VLab(Width + Data.XVarCount) & StringTable.GetString(1108716)
                 Exit Sub
             End If
         Next
@@ -175,8 +175,8 @@ Partial Friend NotInheritable Class BestSubsetSelector
             Else
                 FirstIndex = Width + Data.XVarCount
             End If
-            Call ColumnWriter.TabulateCategories(Data.ReportData.Categories(Width).NumC, Data.ReportData.Categories(Width).C, Data.ReportData.Categories(Width).CI, Data.ReportData.Categories(Width).CIS, Data.ReportData.Vars(FirstIndex).Var)
-            Data.ReportData.Vars(FirstIndex).NumLevels = Data.ReportData.Categories(Width).NumC
+            Call ColumnWriter.TabulateCategories(Data.ReportData.Cat(Width).NumC, Data.ReportData.Cat(Width).C, Data.ReportData.Cat(Width).CI, Data.ReportData.Cat(Width).CIS, Data.ReportData.Vars(FirstIndex).Var)
+            Data.ReportData.Vars(FirstIndex).NumLevels = Data.ReportData.Cat(Width).NumC
         Next
         ' One random sample per column index; the index XVarCount + Width must stay within
         ' YColumn.
@@ -189,7 +189,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
         ' Example: with Nobs = 50, MeanValue = 5000, and with 2 response levels VarianceValue =
         ' 15000.
         MeanValue = Data.Nobs * 100
-        VarianceValue = Data.ReportData.Categories(0).NumC * MeanValue + MeanValue
+        VarianceValue = Data.ReportData.Cat(0).NumC * MeanValue + MeanValue
         For DisplayHeight = 1 To Data.Nobs
             With Observations(DisplayHeight)
                 If .CI(0) > 0 Then
@@ -197,13 +197,13 @@ Partial Friend NotInheritable Class BestSubsetSelector
                         If Width > 0 Then
                             ' CIS from TabulateCategories remaps the level codes, so tabulation
                             ' must run before this loop.
-                            .CI(Width) = Data.ReportData.Categories(Width).CIS(.CI(Width))
+                            .CI(Width) = Data.ReportData.Cat(Width).CIS(.CI(Width))
                             ' Level codes are scaled to 0..1 before weighting; with NumC = 3,
                             ' level 3 gives 1.0 times its random sample and level 1 gives 0.
-                            StdDeviation = (.CI(Width) - 1.0) / (Data.ReportData.Categories(Width).NumC - 1.0) * Samples(Data.XVarCount + Width)
+                            StdDeviation = (.CI(Width) - 1.0) / (Data.ReportData.Cat(Width).NumC - 1.0) * Samples(Data.XVarCount + Width)
                             Predictions(DisplayHeight) = Predictions(DisplayHeight) + StdDeviation
                         Else
-                            .CI(0) = Data.ReportData.Categories(0).CIS(.CI(0))
+                            .CI(0) = Data.ReportData.Cat(0).CIS(.CI(0))
                             Predictions(DisplayHeight) = MeanValue
                         End If
                     Next

@@ -73,7 +73,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
             With ObservationHistory(DisplayHeight)
                ' When CI(0) is 0, the observed column and the misclassification mark stay empty.
                If .CI(0) > 0 Then
-                  RawValues(2) = Data.ReportData.Categories(0).C(.CI(0))
+                  RawValues(2) = Data.ReportData.Cat(0).C(.CI(0))
                   If .CI(0) <> .PredGroup Then
                      RawValues(1) = RawValues(1) & StringTable.GetString(193246)
                      BottomMargin = 1
@@ -83,7 +83,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
                If .PredGroup > 0 Then
                   Select Case Data.ModelType
                      Case 1, 2, 3
-                        RawValues(3) = Data.ReportData.Categories(0).C(.PredGroup)
+                        RawValues(3) = Data.ReportData.Cat(0).C(.PredGroup)
                         RawValues(4) = ValueFormatter.FormatValue(.Pred(.PredGroup).Value, NoteText)
                         ' Lower and upper limits are filled only when there are exactly two
                         ' groups.

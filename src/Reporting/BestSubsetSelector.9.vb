@@ -42,7 +42,7 @@ Friend NotInheritable Partial Class BestSubsetSelector
             Else
                 Caption = ""
             End If
-            ReportPrinter.Invoke(Data.ReportData.Categories(0).C(CategoryIndex), 0, Data.Weights(CategoryIndex), 0, Data.Counts(CategoryIndex), 0, CategoryLabel, 0, FileSuffix, 0, Caption, 0, Report)
+            ReportPrinter.Invoke(Data.ReportData.Cat(0).C(CategoryIndex), 0, Data.Weights(CategoryIndex), 0, Data.Counts(CategoryIndex), 0, CategoryLabel, 0, FileSuffix, 0, Caption, 0, Report)
         Next CategoryIndex
         ' Index 0 of Weights and Counts feeds the total row, while groups use indexes 1 to
         ' GroupCount.

@@ -366,6 +366,7 @@ Partial Module CategoryModels
     <Serializable()> Structure MdlModelType : Implements ICloneable
         Dim Cat() As MLCatType
         Dim CatVarIdUsed() As Integer
+        Dim COV As MLCovType
         Dim CVars() As Factors.FactorType
         Dim df() As MLDFType
         Dim FName As String
@@ -398,7 +399,7 @@ Partial Module CategoryModels
         Dim VariableNames As Integer
         Dim Vars() As Factors.FactorType
         Dim VLab() As String
-        Dim Vt() As Double
+        Dim Vt() As DataTypes.ValueType
         Dim XLab() As String
         Dim XLab1() As String
         Dim XLab2() As String
@@ -434,7 +435,7 @@ Partial Module CategoryModels
             If TVars IsNot Nothing Then cloned.TVars = CType(TVars.Clone, Factors.FactorType())
             If Vars IsNot Nothing Then cloned.Vars = CType(Vars.Clone, Factors.FactorType())
             If VLab IsNot Nothing Then cloned.VLab = CType(VLab.Clone, String())
-            If Vt IsNot Nothing Then cloned.Vt = CType(Vt.Clone, Double())
+            If Vt IsNot Nothing Then cloned.Vt = CType(Vt.Clone, DataTypes.ValueType())
             If XLab IsNot Nothing Then cloned.XLab = CType(XLab.Clone, String())
             If XLab1 IsNot Nothing Then cloned.XLab1 = CType(XLab1.Clone, String())
             If XLab2 IsNot Nothing Then cloned.XLab2 = CType(XLab2.Clone, String())
@@ -484,8 +485,28 @@ Partial Module CategoryModels
         End Function
     End Structure
 
+    ''' <summary>
+    ''' Row counts of a model's data: all rows, and the rows filtered out, missing X, Y or frequency,
+    ''' kept for validation, and used in the fit.
+    ''' </summary>
     <Serializable()> Structure MLCountType
+        Dim Filtered As Integer
+        Dim FMissing As Integer
         Dim Total As Integer
+        Dim Used As Integer
+        Dim Validation As Integer
+        Dim XMissing As Integer
+        Dim YMissing As Integer
+    End Structure
+
+    ''' <summary>
+    ''' Covariate settings of a model: the covariate variables, their values per combination row.
+    ''' </summary>
+    <Serializable()> Structure MLCovType
+        Dim CovVarId() As Integer
+        Dim NumCombos As Integer
+        Dim NumCovVars As Integer
+        Dim Value(,) As Double
     End Structure
 
     <Serializable()> Structure MLDFType : Implements ICloneable

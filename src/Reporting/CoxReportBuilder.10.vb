@@ -77,14 +77,14 @@ Namespace Reporting
 			For _currentIndex = 1 To _model.NumActiveXs
 				' The first term gets no joining string in front of it.
 				If Len(_outputFileName) = 0 Then
-					_outputFileName = Trim(_model.B(_currentIndex)) & StringTable.GetString(193246) & _analysis.DataSet.Entries(_model.XDNum(_currentIndex)).Label
+					_outputFileName = Trim(_model.B(_currentIndex)) & StringTable.GetString(193246) & _analysis.DataSet.df(_model.XDNum(_currentIndex)).Label
 				Else
 					' The extra string goes only before non-negative coefficients, because a
 					' negative coefficient's text already starts with its own minus sign.
 					If _model.B(_currentIndex) >= 0 Then
 						_outputFileName = _outputFileName & StringTable.GetString(959485)
 					End If
-					_outputFileName = _outputFileName & StringTable.GetString(50054) & Trim(_model.B(_currentIndex)) & StringTable.GetString(193246) & _analysis.DataSet.Entries(_model.XDNum(_currentIndex)).Label
+					_outputFileName = _outputFileName & StringTable.GetString(50054) & Trim(_model.B(_currentIndex)) & StringTable.GetString(193246) & _analysis.DataSet.df(_model.XDNum(_currentIndex)).Label
 				End If
 			Next
 

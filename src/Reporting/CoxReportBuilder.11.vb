@@ -42,7 +42,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
             ' cells 6 to 8 empty instead of showing the previous predictor's values.
             ReDim _cellValues(8)
 
-            _cellValues(1) = StringTable.GetString(2606) & CStr(_currentIndex) & StringTable.GetString(50054) & _analysis.DataSet.Entries(_model.XDNum(_currentIndex)).Label
+            _cellValues(1) = StringTable.GetString(2606) & CStr(_currentIndex) & StringTable.GetString(50054) & _analysis.DataSet.df(_model.XDNum(_currentIndex)).Label
             _cellValues(2) = ValueFormatter.FormatValue(_model.B(_currentIndex), _labels(1))
             _standardError = Math.Sqrt(System.Math.Abs((_model.Var(_currentIndex, _currentIndex))))
             _cellValues(3) = ValueFormatter.FormatValue(_standardError, _labels(4))

@@ -51,7 +51,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
         ' Index 0 is unused; slots 1 to 7 hold the label, the estimate, its limits, then the risk
         ' ratio and its limits.
         ReDim _cellValues(7)
-        _cellValues(1) = StringTable.GetString(2606) & CStr(_currentIndex) & StringTable.GetString(50054) & _analysis.DataSet.Entries(_model.XDNum(_currentIndex)).Label
+        _cellValues(1) = StringTable.GetString(2606) & CStr(_currentIndex) & StringTable.GetString(50054) & _analysis.DataSet.df(_model.XDNum(_currentIndex)).Label
         _cellValues(2) = ValueFormatter.FormatValue(_model.B(_currentIndex), _labels(1))
 
         ' Abs keeps a slightly negative variance diagonal from turning the standard error into

@@ -95,8 +95,8 @@ Namespace Reporting
                                 _headerRow(_outputIndex) = StringTable.GetString(568667)
                                 ' Labels longer than 10 characters are replaced by a fixed string
                                 ' followed by the variable number.
-                                If Len(_analysis.DataSet.Entries(_model.XDNum(_columnIndex)).Label) <= 10 Then
-                                    _footerValues(_outputIndex) = _analysis.DataSet.Entries(_model.XDNum(_columnIndex)).Label
+                                If Len(_analysis.DataSet.df(_model.XDNum(_columnIndex)).Label) <= 10 Then
+                                    _footerValues(_outputIndex) = _analysis.DataSet.df(_model.XDNum(_columnIndex)).Label
                                 Else
                                     _footerValues(_outputIndex) = StringTable.GetString(2606) & _model.XDNum(_columnIndex)
                                 End If

@@ -22,7 +22,7 @@ Namespace Reporting
                         For _currentIndex = 1 To _analysis.DataSet.NumXs
                             ' Xs of the other terms are packed from slot 1 up, so _catIndex ends
                             ' as the active count.
-                            If _analysis.DataSet.Entries(_currentIndex).Term <> _termIndex Then _catIndex += 1 : _secondaryCoxModel.XDNum(_catIndex) = _currentIndex
+                            If _analysis.DataSet.df(_currentIndex).Term <> _termIndex Then _catIndex += 1 : _secondaryCoxModel.XDNum(_catIndex) = _currentIndex
                         Next
                         _secondaryCoxModel.NumActiveXs = _catIndex
                         CoxRegressionMethods.FitModel(_analysis, _secondaryCoxModel, _records, _panel)

@@ -2,6 +2,13 @@ Namespace Reporting
 Partial Module DataTypes
 
     ''' <summary>
+    ''' The separator between the parts of a model term or value list (kept in saved templates), and
+    ''' the one between the conditions of a filter statement.
+    ''' </summary>
+    Public Const InteractionSymbol As String = "*"
+    Public Const TermSeparator As String = ";"
+
+    ''' <summary>
     ''' One variable reference or cell value: the column (VarNo), the row, how the value is stored and
     ''' whether it is missing. Missing holds the variable's missing-value codes, text or numbers, from
     ''' index 1 to NumMissing.

@@ -100,16 +100,28 @@ Partial Module Factors
     ''' number.
     ''' </summary>
     <Serializable()> Public Structure FactorType : Implements ICloneable
+        Public C() As Object
         Public C_Type As Integer
+        Public CatVarIdUsed As Integer
+        Public CI() As Integer
+        Public CIS() As Double
+        ''' <summary>Coding of each level (row) in the model's columns for this variable.</summary>
+        Public Contrast(,) As Double
         Public DecimalPlaces As Integer
         Public Fixed As Integer
         Public inputtype As Integer
         Public IntervalMin As Double
         Public IntervalWidth As Double
+        Public Levels() As Integer
+        Public Mean As Double
+        Public MeanCnt As Double
         Public MxM As MxMType
+        Public NumCs As Integer
         Public NumIntervals As Integer
+        Public NumLevels As Integer
         Public Ref As Object
         Public RefFlag As Integer
+        Public RefIndex As Integer
         Public SubjectType As Integer
         Public UpperLimits As String
         Public Var As DataTypes.ValueType
@@ -119,6 +131,11 @@ Partial Module Factors
 
         Public Function Clone() As Object Implements ICloneable.Clone
             Dim copy As FactorType = Me
+            If C IsNot Nothing Then copy.C = CType(C.Clone, Object())
+            If CI IsNot Nothing Then copy.CI = CType(CI.Clone, Integer())
+            If CIS IsNot Nothing Then copy.CIS = CType(CIS.Clone, Double())
+            If Contrast IsNot Nothing Then copy.Contrast = CType(Contrast.Clone, Double(,))
+            If Levels IsNot Nothing Then copy.Levels = CType(Levels.Clone, Integer())
             copy.MxM = CType(MxM.Clone(), MxMType)
             copy.Var = CType(Var.Clone(), DataTypes.ValueType)
             Return copy

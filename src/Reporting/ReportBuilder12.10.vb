@@ -70,7 +70,7 @@ Partial Friend NotInheritable Class ReportBuilder12
                         Case 2
                             ' Without a predicted group, an empty string is written to the cell.
                             If .PredGroup > 0 Then
-                                CellWriter.AddCode(_dataSet.ReportData.Categories(0).C(.PredGroup),
+                                CellWriter.AddCode(_dataSet.ReportData.Cat(0).C(.PredGroup),
                                     _obsIndex, _dataSet.SubRes.SV(_precisionDigits).FCol)
 
                             Else

@@ -45,7 +45,7 @@ Partial Friend NotInheritable Class ReportBuilder12
         FillAverageColumn()
         For RowIndex = 1 To RowCount
             If RowIndex < RowCount Then
-                CellText = CStr(_dataSet.ReportData.Categories(0).C(RowIndex))
+                CellText = CStr(_dataSet.ReportData.Cat(0).C(RowIndex))
             Else
                 CellText = StringTable.GetString(553682)
             End If
@@ -98,7 +98,7 @@ Partial Friend NotInheritable Class ReportBuilder12
         For ColumnIndex = 1 To ColumnCount
             If ColumnIndex < ColumnCount Then
 
-                CellGrid(1, ColumnIndex + 1 - 1) = _dataSet.ReportData.Categories(0).C(ColumnIndex)
+                CellGrid(1, ColumnIndex + 1 - 1) = _dataSet.ReportData.Cat(0).C(ColumnIndex)
             Else
                 CellGrid(1, ColumnIndex + 1 - 1) = StringTable.GetString(553682)
             End If

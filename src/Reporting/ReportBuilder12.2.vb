@@ -166,8 +166,8 @@ Namespace Reporting
                 GoTo WarningTooFewFactors
             End If
 
-            ReDim _dataSet.ReportData.VariableLabels(_dataSet.TotalFactors)
-            _dataSet.ReportData.VariableLabels(0) = StringTable.GetString(387269)
+            ReDim _dataSet.ReportData.VLab(_dataSet.TotalFactors)
+            _dataSet.ReportData.VLab(0) = StringTable.GetString(387269)
             CellWriter.PrepareFactor(_dataSet.ReportData.Vars(_dataSet.ResponseIndex))
 
             For _precisionDigits = 1 To _dataSet.CovariateCount
@@ -177,7 +177,7 @@ Namespace Reporting
             ReDim _valueItems(_dataSet.TotalFactors)
             _sampleStart = 0
             For _precisionDigits = 1 To _dataSet.TotalFactors
-                _dataSet.ReportData.VariableLabels(_precisionDigits) =
+                _dataSet.ReportData.VLab(_precisionDigits) =
                 ColumnWriter.FormatFactor(_dataSet.ReportData.Vars(_precisionDigits), HeaderLevels, 0)
 
                 _valueItems(_precisionDigits) = _dataSet.ReportData.Vars(_precisionDigits).Var.Clone

@@ -23,7 +23,7 @@ Namespace Reporting
             _columnWidth = 0
 
             ReDim _primaryObservations(_dataSet.Summary.Total)
-            ReDim _dataSet.ReportData.Categories(_dataSet.NumCatVar)
+            ReDim _dataSet.ReportData.Cat(_dataSet.NumCatVar)
             _dataSet.GroupCount = 0
 
             'Omit missing and invalid cases.
@@ -93,7 +93,7 @@ Namespace Reporting
                             ' are present. CI(0) = 0 marks the other rows, and the sort section
                             ' gives them keys that never match.
                             If _termCount = 0 And _thinInterval = 0 Then
-                                Call LogLinearModelHelpers.AddUniqueObject(_rawColumns(_dataSet.ReportData.Vars(_dataSet.YCol).Var.VarNo), _dataSet.ReportData.Vars(_dataSet.YCol).Var.DataType, _dataSet.ReportData.Categories(0).NumC, _dataSet.ReportData.Categories(0).C, _primaryObservations(_columnWidth).CI(0))
+                                Call LogLinearModelHelpers.AddUniqueObject(_rawColumns(_dataSet.ReportData.Vars(_dataSet.YCol).Var.VarNo), _dataSet.ReportData.Vars(_dataSet.YCol).Var.DataType, _dataSet.ReportData.Cat(0).NumC, _dataSet.ReportData.Cat(0).C, _primaryObservations(_columnWidth).CI(0))
                             Else
                                 .CI(0) = 0
                             End If
@@ -159,7 +159,7 @@ Namespace Reporting
                             If _dataSet.NumCatVar > 0 Then
                                 For _pageWidth = 1 To _dataSet.NumCatVar
                                     _plotHeight = _pageWidth + _dataSet.NvX
-                                    Call LogLinearModelHelpers.AddUniqueObject(_rawColumns(_dataSet.ReportData.Vars(_plotHeight).Var.VarNo), _dataSet.ReportData.Vars(_plotHeight).Var.DataType, _dataSet.ReportData.Categories(_pageWidth).NumC, _dataSet.ReportData.Categories(_pageWidth).C, _primaryObservations(_columnWidth).CI(_pageWidth))
+                                    Call LogLinearModelHelpers.AddUniqueObject(_rawColumns(_dataSet.ReportData.Vars(_plotHeight).Var.VarNo), _dataSet.ReportData.Vars(_plotHeight).Var.DataType, _dataSet.ReportData.Cat(_pageWidth).NumC, _dataSet.ReportData.Cat(_pageWidth).C, _primaryObservations(_columnWidth).CI(_pageWidth))
                                 Next _pageWidth
                             End If
                         End With
@@ -177,18 +177,18 @@ Namespace Reporting
                 Exit Sub
             End If
 
-            If _dataSet.ReportData.Categories(0).NumC < 2 Then
+            If _dataSet.ReportData.Cat(0).NumC < 2 Then
                 ' A single observed outcome level is padded with a second level of value 0,
                 ' flagged as the reference, so the model still has two groups.
-                ReDim Preserve _dataSet.ReportData.Categories(0).C(2)
-                _dataSet.ReportData.Categories(0).NumC = 2
-                _dataSet.ReportData.Categories(0).C(2) = 0
+                ReDim Preserve _dataSet.ReportData.Cat(0).C(2)
+                _dataSet.ReportData.Cat(0).NumC = 2
+                _dataSet.ReportData.Cat(0).C(2) = 0
                 _dataSet.ReportData.Vars(_dataSet.YCol).Ref = 0
                 _dataSet.ReportData.Vars(_dataSet.YCol).RefFlag = 1
             End If
 
-            _dataSet.GroupCount = _dataSet.ReportData.Categories(0).NumC
-            If _dataSet.ReportData.Categories(0).NumC < 2 Then
+            _dataSet.GroupCount = _dataSet.ReportData.Cat(0).NumC
+            If _dataSet.ReportData.Cat(0).NumC < 2 Then
                 _dataSet.ErrorMessage = StringTable.GetString(1108545)
                 Exit Sub
             End If
@@ -198,14 +198,14 @@ Namespace Reporting
                 ' A minimum equal to the maximum means the covariate never varied across the
                 ' stored rows.
                 If _expectedValues(_precisionDigits) = _observedValues(_precisionDigits) Then
-                    _dataSet.ErrorMessage = StringTable.GetString(1108614) & _dataSet.ReportData.VariableLabels(_precisionDigits) & StringTable.GetString(1108691)
+                    _dataSet.ErrorMessage = StringTable.GetString(1108614) & _dataSet.ReportData.VLab(_precisionDigits) & StringTable.GetString(1108691)
                     Exit Sub
                 End If
             Next _precisionDigits
 
             For _precisionDigits = 0 To _dataSet.NumCatVar
-                If _dataSet.ReportData.Categories(_precisionDigits).NumC < 2 Then
-                    _dataSet.ErrorMessage = StringTable.GetString(148286) & _dataSet.ReportData.VariableLabels(_precisionDigits + _dataSet.NvX) & StringTable.GetString(1108716)
+                If _dataSet.ReportData.Cat(_precisionDigits).NumC < 2 Then
+                    _dataSet.ErrorMessage = StringTable.GetString(148286) & _dataSet.ReportData.VLab(_precisionDigits + _dataSet.NvX) & StringTable.GetString(1108716)
                     Exit Sub
                 End If
             Next _precisionDigits
@@ -219,9 +219,9 @@ Namespace Reporting
 
                 ' Afterwards each stored level index is replaced through CIS in the sort section
                 ' below.
-                Call ColumnWriter.TabulateCategories(_dataSet.ReportData.Categories(_precisionDigits).NumC, _dataSet.ReportData.Categories(_precisionDigits).C, _dataSet.ReportData.Categories(_precisionDigits).CI, _dataSet.ReportData.Categories(_precisionDigits).CIS, _dataSet.ReportData.Vars(_chartRows).Var)
+                Call ColumnWriter.TabulateCategories(_dataSet.ReportData.Cat(_precisionDigits).NumC, _dataSet.ReportData.Cat(_precisionDigits).C, _dataSet.ReportData.Cat(_precisionDigits).CI, _dataSet.ReportData.Cat(_precisionDigits).CIS, _dataSet.ReportData.Vars(_chartRows).Var)
 
-                _dataSet.ReportData.Vars(_chartRows).NumLevels = _dataSet.ReportData.Categories(_precisionDigits).NumC
+                _dataSet.ReportData.Vars(_chartRows).NumLevels = _dataSet.ReportData.Cat(_precisionDigits).NumC
             Next _precisionDigits
 
             ' Each column gets a random coefficient. A row's key is the sum of its scaled values
@@ -239,7 +239,7 @@ Namespace Reporting
             ' that must stay separate start at 15000 plus their row number.
             _meanValue = _dataSet.Nobs * 100
 
-            _stdDeviation = _dataSet.ReportData.Categories(0).NumC * _meanValue + _meanValue
+            _stdDeviation = _dataSet.ReportData.Cat(0).NumC * _meanValue + _meanValue
 
             'Cases sorting section
             For _columnWidth = 1 To _dataSet.Nobs
@@ -249,16 +249,16 @@ Namespace Reporting
                         For _precisionDigits = 0 To _dataSet.NumCatVar
                             If _precisionDigits > 0 Then
 
-                                .CI(_precisionDigits) = _dataSet.ReportData.Categories(_precisionDigits).CIS(.CI(_precisionDigits))
+                                .CI(_precisionDigits) = _dataSet.ReportData.Cat(_precisionDigits).CIS(.CI(_precisionDigits))
 
                                 ' A level is scaled into 0..1 before weighting. For example, level
                                 ' 3 of 5 gives (3-1)/(5-1) = 0.5.
-                                _varianceValue = (.CI(_precisionDigits) - 1.0#) / (_dataSet.ReportData.Categories(_precisionDigits).NumC - 1.0#) * _fitted(_dataSet.NvX + _precisionDigits)
+                                _varianceValue = (.CI(_precisionDigits) - 1.0#) / (_dataSet.ReportData.Cat(_precisionDigits).NumC - 1.0#) * _fitted(_dataSet.NvX + _precisionDigits)
 
                                 _quantiles(_columnWidth) = _quantiles(_columnWidth) + _varianceValue
 
                             Else
-                                .CI(0) = _dataSet.ReportData.Categories(0).CIS(.CI(0))
+                                .CI(0) = _dataSet.ReportData.Cat(0).CIS(.CI(0))
                                 ' The outcome level is left out of the key, so rows that differ
                                 ' only in outcome share a key and form one covariate pattern.
                                 _quantiles(_columnWidth) = _meanValue

@@ -6,7 +6,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 
     _report.PageTitle.Line1a = StringTable.GetString(799398)
     ' Line1b shows the TaxIdColumn variable's label beside the Line1a caption.
-    _report.PageTitle.Line1b = _dataSet.ReportData.VariableLabels(_dataSet.TaxIdColumn)
+    _report.PageTitle.Line1b = _dataSet.ReportData.VLab(_dataSet.TaxIdColumn)
 
     ' Heading lines two and three stay blank for this report.
     _report.PageTitle.Line2a = ""

@@ -90,7 +90,7 @@ Namespace Reporting
                     _leftMargin = 0
                     With _observations(_columnWidth)
                         If .CI(0) > 0 Then
-                            _rowValues(2) = _dataSet.ReportData.Categories(0).C(.CI(0))
+                            _rowValues(2) = _dataSet.ReportData.Cat(0).C(.CI(0))
                             ' An observed category that differs from the predicted group marks the
                             ' row and sets _leftMargin. Types 2, 5 and 15 later use _leftMargin to
                             ' print only these rows.
@@ -102,7 +102,7 @@ Namespace Reporting
                         If .PredGroup > 0 Then
                             Select Case _dataSet.ModelType
                                 Case 1, 2, 3
-                                    _rowValues(3) = _dataSet.ReportData.Categories(0).C(.PredGroup)
+                                    _rowValues(3) = _dataSet.ReportData.Cat(0).C(.PredGroup)
                                     _rowValues(4) = ValueFormatter.FormatValue(.Pred(.PredGroup).Value, YFormat)
                                     ' Confidence bounds are shown only for two-group models.
                                     ' Otherwise columns 5 and 6 stay empty.

@@ -42,7 +42,7 @@ Namespace Reporting
                 Else
                     _accuracyText = ""
                 End If
-                ReportPrinter.Invoke(_dataSet.ReportData.Categories(0).C(_rowIndex), 0, _dataSet.Weights(_rowIndex), 0, _dataSet.Counts(_rowIndex), 0, FactorLabel, 0, _remarks, 0, _accuracyText, 0, _report)
+                ReportPrinter.Invoke(_dataSet.ReportData.Cat(0).C(_rowIndex), 0, _dataSet.Weights(_rowIndex), 0, _dataSet.Counts(_rowIndex), 0, FactorLabel, 0, _remarks, 0, _accuracyText, 0, _report)
             Next
 
             ' Index 0 of Weights and Counts holds the overall totals, so 90 correct of a total

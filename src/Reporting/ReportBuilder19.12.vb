@@ -32,7 +32,7 @@ Partial Friend NotInheritable Class ReportBuilder19
             _linesOnPage = _linesOnPage + 1
             ' Indices 1 to 8 hold the eight columns; index 0 is unused.
             _rowValues = New Object(8) {}
-            _rowValues(1) = StringTable.GetString(2606) & CStr(_rowIndex2) & StringTable.GetString(50054) & _analysisData.DataSet.Entries(_model.XDNum(_rowIndex2)).Label
+            _rowValues(1) = StringTable.GetString(2606) & CStr(_rowIndex2) & StringTable.GetString(50054) & _analysisData.DataSet.df(_model.XDNum(_rowIndex2)).Label
             _rowValues(2) = ValueFormatter.FormatValue(_model.B(_rowIndex2), _formatStrings(1))
             ' Abs keeps Sqrt from returning NaN when a diagonal variance entry comes out slightly
             ' negative.

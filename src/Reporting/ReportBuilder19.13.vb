@@ -74,7 +74,7 @@ Partial Friend NotInheritable Class ReportBuilder19
             'the parameter label is set into first value for the output
             _rowValues(1) = StringTable.GetString(2606) & _
                 CStr(_rowIndex2) & StringTable.GetString(50054) & _
-                    _analysisData.DataSet.Entries( _
+                    _analysisData.DataSet.df( _
                     _model.XDNum(_rowIndex2)).Label
 
             _rowValues(2) = _

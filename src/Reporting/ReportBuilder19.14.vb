@@ -91,8 +91,8 @@ Namespace Reporting
                             _formattedValues(_columnIndex2) = StringTable.GetString(568667)
                             ' Labels longer than 10 characters are replaced by a fixed text plus
                             ' the variable number.
-                            If Len(_analysisData.DataSet.Entries(_model.XDNum(_columnIndex)).Label) <= 10 Then
-                                _labelValues(_columnIndex2) = _analysisData.DataSet.Entries(_model.XDNum(_columnIndex)).Label
+                            If Len(_analysisData.DataSet.df(_model.XDNum(_columnIndex)).Label) <= 10 Then
+                                _labelValues(_columnIndex2) = _analysisData.DataSet.df(_model.XDNum(_columnIndex)).Label
                             Else
                                 _labelValues(_columnIndex2) = StringTable.GetString(2606) & CStr(_model.XDNum(_columnIndex))
                             End If

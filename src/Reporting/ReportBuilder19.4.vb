@@ -18,7 +18,7 @@ Partial Friend NotInheritable Class ReportBuilder19
 					For _rowIndex2 = 1 To _analysisData.DataSet.NumXs
 						' Keep every X except those of this term, so the stored value is the
 						' log-likelihood with the term dropped.
-						If (_analysisData.DataSet.Entries(_rowIndex2).Term <> _termIndex) Then
+						If (_analysisData.DataSet.df(_rowIndex2).Term <> _termIndex) Then
 							_catVarIndex = _catVarIndex + 1
 							_fullModel.XDNum(_catVarIndex) = _rowIndex2
 						End If

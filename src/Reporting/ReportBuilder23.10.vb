@@ -74,7 +74,7 @@ Partial Friend NotInheritable Class ReportBuilder23
             ' The first term gets no joining text before it.
             If Len(_titleText) = 0 Then
                 _titleText = Trim(CStr(_coxModel.B(_currentX))) & StringTable.GetString(193246) & _
-                    _analysis.DataSet.Entries(_coxModel.XDNum(_currentX)).Label
+                    _analysis.DataSet.df(_coxModel.XDNum(_currentX)).Label
             Else
                 ' Only nonnegative coefficients get an explicit sign; negative ones already carry
                 ' a minus from CStr.
@@ -82,7 +82,7 @@ Partial Friend NotInheritable Class ReportBuilder23
                     _titleText = _titleText & StringTable.GetString(959485)
                 End If
                 _titleText = _titleText & StringTable.GetString(50054) & Trim(CStr(_coxModel.B(_currentX))) & _
-                    StringTable.GetString(193246) & _analysis.DataSet.Entries(_coxModel.XDNum(_currentX)).Label
+                    StringTable.GetString(193246) & _analysis.DataSet.df(_coxModel.XDNum(_currentX)).Label
             End If
         Next _currentX
         ReportSettings.PageLayout.OutputWidth = 7

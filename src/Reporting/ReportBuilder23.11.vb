@@ -43,7 +43,7 @@ Partial Friend NotInheritable Class ReportBuilder23
 			
 			' The array is cleared for each row so no value carries over. Index 0 is unused.
 			ReDim _rowValues(8)
-			_rowValues(1) = StringTable.GetString(2606) & CStr(_currentX) & StringTable.GetString(50054) & _analysis.DataSet.Entries(_coxModel.XDNum(_currentX)).Label
+			_rowValues(1) = StringTable.GetString(2606) & CStr(_currentX) & StringTable.GetString(50054) & _analysis.DataSet.df(_coxModel.XDNum(_currentX)).Label
 			_rowValues(2) = ValueFormatter.FormatValue(_coxModel.B(_currentX), _labels(1))
 			
 			' Abs keeps Sqrt from returning NaN if a variance diagonal comes out slightly

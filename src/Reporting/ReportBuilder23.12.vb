@@ -38,7 +38,7 @@ Partial Friend NotInheritable Class ReportBuilder23
             _linesOnPage = _linesOnPage + 1
             ' Index 0 is never filled; cells 1 to 7 match the seven report columns.
             ReDim _rowValues(7)
-            _rowValues(1) = StringTable.GetString(2606) & CStr(_currentX) & StringTable.GetString(50054) & _analysis.DataSet.Entries(_coxModel.XDNum(_currentX)).Label
+            _rowValues(1) = StringTable.GetString(2606) & CStr(_currentX) & StringTable.GetString(50054) & _analysis.DataSet.df(_coxModel.XDNum(_currentX)).Label
             _rowValues(2) = ValueFormatter.FormatValue(_coxModel.B(_currentX), _labels(1))
             ' Abs keeps Sqrt from returning NaN if rounding leaves the diagonal variance slightly
             ' negative.

@@ -80,8 +80,8 @@ Partial Friend NotInheritable Class ReportBuilder23
                             _headerRow(_cellIndex) = StringTable.GetString(568667)
                             ' Labels longer than 10 characters are replaced by a fixed text plus
                             ' the variable number.
-                            If Len(_analysis.DataSet.Entries(_coxModel.XDNum(_columnIndex)).Label) <= 10 Then
-                                _headerValues(_cellIndex) = _analysis.DataSet.Entries(_coxModel.XDNum(_columnIndex)).Label
+                            If Len(_analysis.DataSet.df(_coxModel.XDNum(_columnIndex)).Label) <= 10 Then
+                                _headerValues(_cellIndex) = _analysis.DataSet.df(_coxModel.XDNum(_columnIndex)).Label
                             Else
                                 _headerValues(_cellIndex) = StringTable.GetString(2606) _
                                  & CStr(_coxModel.XDNum(_columnIndex))

@@ -27,7 +27,7 @@ Partial Friend NotInheritable Class ReportBuilder23
                     ' XDNum is filled from index 1, and only the first NumActiveXs entries are
                     ' used as columns.
                     For _currentX = 1 To _analysis.DataSet.NumXs
-                        If _analysis.DataSet.Entries(_currentX).Term <> _termIndex Then
+                        If _analysis.DataSet.df(_currentX).Term <> _termIndex Then
                             _colIndex += 1
                             _currentModel.XDNum(_colIndex) = _currentX
                         End If

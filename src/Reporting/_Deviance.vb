@@ -99,7 +99,7 @@ Partial Friend NotInheritable Class AnalysisReport
                 Iteration = 0
                 With _observations(Fold)
                     If .CI(0) > 0 Then
-                        _rowValues(2) = Parameters2.ReportData.Categories(0).C(.CI(0))
+                        _rowValues(2) = Parameters2.ReportData.Cat(0).C(.CI(0))
                         ' A mismatch between actual and predicted group marks the label and sets
                         ' Iteration, which decides later whether types 2, 5 and 15 print the row.
                         If .CI(0) <> .PredGroup Then
@@ -110,7 +110,7 @@ Partial Friend NotInheritable Class AnalysisReport
                     If .PredGroup > 0 Then
                         Select Case Parameters2.ModelType
                             Case 1 To 3
-                                _rowValues(3) = Parameters2.ReportData.Categories(0).C(.PredGroup)
+                                _rowValues(3) = Parameters2.ReportData.Cat(0).C(.PredGroup)
                                 _rowValues(4) = ValueFormatter.FormatValue(.Pred(.PredGroup).Value, SubtitleText)
                                 ' Confidence limits are only filled when there are exactly two
                                 ' groups.
