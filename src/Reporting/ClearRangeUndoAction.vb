@@ -81,7 +81,7 @@ Namespace Reporting
                     End With
                 End If
 
-                If (AppContext.ActiveDocument.Grid.DocumentState.FilterActive Or AppContext.ActiveDocument.Grid.SheetInfo.RowsHidden) Then
+                If (AppContext.ActiveDocument.Grid.DocumentState.Active Or AppContext.ActiveDocument.Grid.SheetInfo.RowsHidden) Then
                     With resultRange
                         ' Check up to the larger of the two row counts, so rows of either the old
                         ' or the new block can be reached when some rows are hidden.

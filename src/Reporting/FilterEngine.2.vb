@@ -306,7 +306,7 @@ StartOver:
     Public Sub WarnIfStatementSet()
 
         With AppContext.ActiveDocument.CurrentForm()
-            If .DocumentState.FilterEnabled Then
+            If .DocumentState.Active Then
                 If .DocumentState.Filter.Statement <> "" Then
                     Dim Answer As DialogResult = MessageBox.Show(StringTable.GetString(1344317), StringTable.GetString(1343910), MessageBoxButtons.OK, MessageBoxIcon.Information)
                     SetFilterEnabled(False, False)

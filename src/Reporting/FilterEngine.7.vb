@@ -18,27 +18,27 @@ Partial Module FilterEngine
         Try
             With AppContext.ActiveDocument.GridWindow
                 AppContext.ActiveDocument.GridWindow.SpreadControl.SuspendLayout()
-                If .DocumentState.FilterDefined Then
-                    If .DocumentState.FilterActive Then
+                If .DocumentState.HasFilter Then
+                    If .DocumentState.Active Then
                         ' Read the old total before RowTotals is overwritten. Rows up to
                         ' previousTotal already hold a count, rows above it are new, and rows past
                         ' the new total were removed.
-                        previousTotal = .DocumentState.Filters(0).RowTotals
-                        .DocumentState.Filters(0).RowCount = CellWriter.GetCount()
-                        .DocumentState.Filters(0).RowTotals = .DocumentState.Filters(0).RowCount
+                        previousTotal = .DocumentState.EvalData(0).RowTotals
+                        .DocumentState.EvalData(0).RowCount = CellWriter.GetCount()
+                        .DocumentState.EvalData(0).RowTotals = .DocumentState.EvalData(0).RowCount
                         If resetCounts Then
                             firstRow = 1
-                            lastRow = .DocumentState.Filters(0).RowTotals
+                            lastRow = .DocumentState.EvalData(0).RowTotals
                             .DocumentState.IncludedCount = 0
                             .DocumentState.ExcludedCount = 0
                         Else
                             ' Appended rows are always evaluated. For example, with previousTotal
                             ' 50 and fromRow 80, the pass starts at row 51.
                             firstRow = MathHelper.Min(fromRow, previousTotal + 1)
-                            If previousTotal < .DocumentState.Filters(0).RowTotals Then
-                                lastRow = .DocumentState.Filters(0).RowTotals
+                            If previousTotal < .DocumentState.EvalData(0).RowTotals Then
+                                lastRow = .DocumentState.EvalData(0).RowTotals
                             Else
-                                lastRow = MathHelper.Min(toRow, .DocumentState.Filters(0).RowTotals)
+                                lastRow = MathHelper.Min(toRow, .DocumentState.EvalData(0).RowTotals)
                             End If
                         End If
                         For row = firstRow To lastRow
@@ -72,7 +72,7 @@ Partial Module FilterEngine
                         ShowActiveRowIfHidden()
                         ' Rows that no longer exist lose their count and are returned to
                         ' unfiltered formatting. This loop is empty unless the total shrank.
-                        For clearRow = .DocumentState.Filters(0).RowTotals + 1 To previousTotal
+                        For clearRow = .DocumentState.EvalData(0).RowTotals + 1 To previousTotal
                             AppContext.ActiveDocument.GridWindow.ActiveSheet.Rows(clearRow - 1).ResetBackColor()
                             If AppContext.ActiveDocument.GridWindow.ActiveSheet.Rows(clearRow - 1).Tag = False Then
                                 .DocumentState.IncludedCount -= 1
@@ -116,37 +116,37 @@ Finish:
         With AppContext.ActiveDocument.GridWindow
             ' The read and the evaluation below take the row from Filters(0).CurrentRow, not from
             ' the parameter.
-            .DocumentState.Filters(0).CurrentRow = row
-            If .DocumentState.Filters(0).VariableCount > 0 Then
-                CellWriter.ReadRecord(.DocumentState.Filters(0).CurrentRow, .DocumentState.Filters(0).VariableCount, .DocumentState.Filters(0).VariableInfos, values, readCount)
+            .DocumentState.EvalData(0).CurrentRow = row
+            If .DocumentState.EvalData(0).TNumUsedRows > 0 Then
+                CellWriter.ReadRecord(.DocumentState.EvalData(0).CurrentRow, .DocumentState.EvalData(0).TNumUsedRows, .DocumentState.EvalData(0).VariableInfos, values, readCount)
                 If readCount > 0 Then
-                    For varIndex = 1 To .DocumentState.Filters(0).VariableCount
+                    For varIndex = 1 To .DocumentState.EvalData(0).TNumUsedRows
                         ' A missing value is replaced by -1.7E+308, so the formula compares that
                         ' number instead of the value left by the read.
-                        If .DocumentState.Filters(0).VariableInfos(varIndex).IsMissing Then
-                            values(.DocumentState.Filters(0).VariableInfos(varIndex).VarNo) = -1.7E+308
+                        If .DocumentState.EvalData(0).VariableInfos(varIndex).IsMissing Then
+                            values(.DocumentState.EvalData(0).VariableInfos(varIndex).VarNo) = -1.7E+308
                         End If
                     Next varIndex
                 End If
             End If
-            FormulaParser.EvaluatePostfix(.DocumentState.Formulas(0), .DocumentState.Filters(0), values)
+            FormulaParser.EvaluatePostfix(.DocumentState.ParseStates(0), .DocumentState.EvalData(0), values)
             ' defaultColor is never assigned, so it holds Color.Empty.
             Dim defaultColor As Color
-            If MathHelper.ReadDouble(.DocumentState.Formulas(0).Result) <> 0 Then
-                AppContext.ActiveDocument.GridWindow.ActiveSheet.Rows(.DocumentState.Filters(0).CurrentRow - 1).ResetBackColor()
-                AppContext.ActiveDocument.GridWindow.ActiveSheet.Rows(.DocumentState.Filters(0).CurrentRow - 1).Tag = False
-                AppContext.ActiveDocument.GridWindow.ActiveSheet.Rows(.DocumentState.Filters(0).CurrentRow - 1).ForeColor = defaultColor
-                AppContext.ActiveDocument.GridWindow.ActiveSheet.RowHeader.Rows(.DocumentState.Filters(0).CurrentRow - 1).ForeColor = Color.Green
-                AppContext.ActiveDocument.GridWindow.ActiveSheet.RowHeader.Rows(.DocumentState.Filters(0).CurrentRow - 1).Font = New Font(AppContext.ActiveDocument.GridWindow.SpreadControl.Font, FontStyle.Bold)
-                AppContext.ActiveDocument.GridWindow.ActiveSheet.Rows(.DocumentState.Filters(0).CurrentRow - 1).Visible = True
+            If MathHelper.ReadDouble(.DocumentState.ParseStates(0).Result) <> 0 Then
+                AppContext.ActiveDocument.GridWindow.ActiveSheet.Rows(.DocumentState.EvalData(0).CurrentRow - 1).ResetBackColor()
+                AppContext.ActiveDocument.GridWindow.ActiveSheet.Rows(.DocumentState.EvalData(0).CurrentRow - 1).Tag = False
+                AppContext.ActiveDocument.GridWindow.ActiveSheet.Rows(.DocumentState.EvalData(0).CurrentRow - 1).ForeColor = defaultColor
+                AppContext.ActiveDocument.GridWindow.ActiveSheet.RowHeader.Rows(.DocumentState.EvalData(0).CurrentRow - 1).ForeColor = Color.Green
+                AppContext.ActiveDocument.GridWindow.ActiveSheet.RowHeader.Rows(.DocumentState.EvalData(0).CurrentRow - 1).Font = New Font(AppContext.ActiveDocument.GridWindow.SpreadControl.Font, FontStyle.Bold)
+                AppContext.ActiveDocument.GridWindow.ActiveSheet.Rows(.DocumentState.EvalData(0).CurrentRow - 1).Visible = True
             Else
-                AppContext.ActiveDocument.GridWindow.ActiveSheet.Rows(.DocumentState.Filters(0).CurrentRow - 1).BackColor = Color.WhiteSmoke
-                AppContext.ActiveDocument.GridWindow.ActiveSheet.Rows(.DocumentState.Filters(0).CurrentRow - 1).ForeColor = Color.Gray
-                AppContext.ActiveDocument.GridWindow.ActiveSheet.Rows(.DocumentState.Filters(0).CurrentRow - 1).Tag = True
-                AppContext.ActiveDocument.GridWindow.ActiveSheet.RowHeader.Rows(.DocumentState.Filters(0).CurrentRow - 1).Font = New Font(AppContext.ActiveDocument.GridWindow.SpreadControl.Font, FontStyle.Regular)
-                AppContext.ActiveDocument.GridWindow.ActiveSheet.RowHeader.Rows(.DocumentState.Filters(0).CurrentRow - 1).ForeColor = Color.Gray
-                If .DocumentState.HideExcluded Then
-                    AppContext.ActiveDocument.GridWindow.ActiveSheet.Rows(.DocumentState.Filters(0).CurrentRow - 1).Visible = False
+                AppContext.ActiveDocument.GridWindow.ActiveSheet.Rows(.DocumentState.EvalData(0).CurrentRow - 1).BackColor = Color.WhiteSmoke
+                AppContext.ActiveDocument.GridWindow.ActiveSheet.Rows(.DocumentState.EvalData(0).CurrentRow - 1).ForeColor = Color.Gray
+                AppContext.ActiveDocument.GridWindow.ActiveSheet.Rows(.DocumentState.EvalData(0).CurrentRow - 1).Tag = True
+                AppContext.ActiveDocument.GridWindow.ActiveSheet.RowHeader.Rows(.DocumentState.EvalData(0).CurrentRow - 1).Font = New Font(AppContext.ActiveDocument.GridWindow.SpreadControl.Font, FontStyle.Regular)
+                AppContext.ActiveDocument.GridWindow.ActiveSheet.RowHeader.Rows(.DocumentState.EvalData(0).CurrentRow - 1).ForeColor = Color.Gray
+                If .DocumentState.HideFlaggedRows Then
+                    AppContext.ActiveDocument.GridWindow.ActiveSheet.Rows(.DocumentState.EvalData(0).CurrentRow - 1).Visible = False
                 End If
             End If
         End With
@@ -181,12 +181,12 @@ Finish:
                 End If
             End If
         End With
-        If AppContext.ActiveDocument.GridWindow.DocumentState.FilterDefined Then
+        If AppContext.ActiveDocument.GridWindow.DocumentState.HasFilter Then
             With AppContext.ActiveDocument.GridWindow
-                If .DocumentState.FilterActive Then
+                If .DocumentState.Active Then
                     ' An edit that reaches the last filtered row or beyond is always refiltered.
                     ' Earlier rows are refiltered only when a relevant column changed.
-                    If toRow < .DocumentState.Filters(0).RowTotals Then
+                    If toRow < .DocumentState.EvalData(0).RowTotals Then
                         inFilter = IsColumnInFilterRange(firstColumn, lastColumn)
                         ' Only the silent recalculation sets changed, so the group scan runs only
                         ' after a silent recalculation that reported a change.

@@ -35,12 +35,12 @@ Partial Module FilterEngine
         'now go through the calculated model to identify locked cols.
         'Now add echr_filter for already identified cols...we need to re-do this after delete col or reset.
         With AppContext.ActiveDocument.GridForm
-            If .DocumentState.FilterOn = True Then
+            If .DocumentState.Active = True Then
                 If .DocumentState.HasFilter Then
                     ' ColumnNumbers is read from index 1 to ColumnCount and holds 1-based column
                     ' numbers, hence filterCol - 1 below.
-                    For filterIndex = 1 To .DocumentState.FilterColumns(0).ColumnCount
-                        filterCol = .DocumentState.FilterColumns(0).ColumnNumbers(filterIndex)
+                    For filterIndex = 1 To .DocumentState.ParseStates(0).NumVarNamesInMath
+                        filterCol = .DocumentState.ParseStates(0).VN(filterIndex)
                         If AppContext.ActiveDocument.GridForm.DataSheet.Columns(filterCol - 1).Locked Then
                             AppContext.ActiveDocument.GridForm.DataSheet.ColumnHeader.Cells(0, filterCol - 1).Renderer = AppContext.ActiveDocument.GridForm.ECHR_TransFilter
                         Else
@@ -64,8 +64,8 @@ Partial Module FilterEngine
             ' This looks only at the condition count, not at FilterOn, so it can return True while
             ' the filter is switched off. With no conditions, or no match, the result is False.
             If .DocumentState.Filter.NumConditions > 0 Then
-                For filterIndex = 1 To .DocumentState.FilterColumns(0).ColumnCount
-                    filterCol = .DocumentState.FilterColumns(0).ColumnNumbers(filterIndex)
+                For filterIndex = 1 To .DocumentState.ParseStates(0).NumVarNamesInMath
+                    filterCol = .DocumentState.ParseStates(0).VN(filterIndex)
                     ' Both ends are inclusive: a filter on column 5 matches the range 3 to 5.
                     If filterCol >= firstColumn And filterCol <= lastColumn Then
                         Return True
@@ -88,7 +88,7 @@ Partial Module FilterEngine
 
                 ' FilterOn is set first because ResetColumnRenderers below reads it and adds
                 ' filter icons only when it is True.
-                .DocumentState.FilterOn = True
+                .DocumentState.Active = True
                 AppContext.ActiveDocument.GridForm.MenuFilterOnOff.Checked = True
                 CType(AppContext.ActiveDocument.GridForm.Toolbar_Filter, Windows.Forms.CheckBox).Checked = True
 
@@ -116,7 +116,7 @@ Partial Module FilterEngine
                 ' FilterOn must be False before ClearRowHighlights runs, because that calls
                 ' ResetColumnRenderers, which adds filter icons only while FilterOn is True; with
                 ' this order the filter icons are dropped.
-                .DocumentState.FilterOn = False
+                .DocumentState.Active = False
 
                 If quiet = False Then
                     ClearRowHighlights() 'clear
@@ -157,7 +157,7 @@ Partial Module FilterEngine
 
         ' Sets up the toolbar status for the flag values.
         With AppContext.ActiveDocument.GridForm
-            If .DocumentState.FilterOn = True Then
+            If .DocumentState.Active = True Then
                 AppContext.ActiveDocument.GridForm.Label_GrdFrmComments.ForeColor = AppContext.ActiveDocument.GridForm.StatusLabel_Comments.ForeColor
 
                 If .DocumentState.HasFilter Then
@@ -166,8 +166,8 @@ Partial Module FilterEngine
                     ' case counts, such as 120 of 500.
                     AppContext.ActiveDocument.GridForm.Label_GrdFrmComments.Text = StringTable.GetString(1344985) & _
                     ProgressReporter.Abbreviate(.DocumentState.Filter.Statement, 40) & _
-                    StringTable.GetString(1345016) & .DocumentState.IncludedCases & _
-                    StringTable.GetString(1345045) & .DocumentState.TotalCases & StringTable.GetString(327220)
+                    StringTable.GetString(1345016) & .DocumentState.IncludedCount & _
+                    StringTable.GetString(1345045) & .DocumentState.EvalData(0).RowTotals & StringTable.GetString(327220)
 
                 Else
                     AppContext.ActiveDocument.GridForm.Label_GrdFrmComments.Text = StringTable.GetString(1345070)
@@ -214,7 +214,7 @@ Partial Module FilterEngine
         ResetColumnRenderers()
 
         'Reset colours and fonts for all cases
-        caseCount = AppContext.ActiveDocument.GridForm.DocumentState.Datasets(0).CaseCount
+        caseCount = AppContext.ActiveDocument.GridForm.DocumentState.EvalData(0).RowTotals
         For caseIndex = 1 To caseCount
             ' Progress is reported every 1000 cases to limit status updates.
             If caseIndex Mod 1000 = 0 Then CellWriter.GlobalStatus(StringTable.GetString(1345195) & caseIndex, False, False)
@@ -258,7 +258,7 @@ Partial Module FilterEngine
 
                 ' Only rows tagged as flagged are hidden. No row is shown here, so rows that are
                 ' already hidden stay hidden.
-                For rowIndex = 1 To .DocumentState.Datasets(0).RowCount
+                For rowIndex = 1 To .DocumentState.EvalData(0).RowCount
                     If AppContext.ActiveDocument.GridForm.DataSheet.Rows(rowIndex - 1).Tag = True Then
                         AppContext.ActiveDocument.GridForm.DataSheet.Rows(rowIndex - 1).Visible = False
                     End If
@@ -308,14 +308,14 @@ Partial Module FilterEngine
             ' SetFilterEnabled.
             .DocumentState.FilterBusy = True
 
-            If .DocumentState.FilterOn Then
+            If .DocumentState.Active Then
                 'turn off the filter and do not change the hiddens
-                .DocumentState.FilterOn = False
+                .DocumentState.Active = False
                 SetFilterEnabled(False)
 
             Else
                 'turn on the filter, ignoring the hiddens flag status
-                .DocumentState.FilterOn = True
+                .DocumentState.Active = True
                 SetFilterEnabled(True)
 
             End If

@@ -6,7 +6,7 @@ Partial Module FilterEngine
 Public Sub PromptSaveChanges()
 	
 	With AppContext.ActiveDocument.GetForm()
-		If .DocumentState.Changed = TRUE Then
+		If .DocumentState.FilterChanged = TRUE Then
 			' The prompt appears only when the filter is not already active.
 			If NOT .DocumentState.Active Then
 				'Combine DB Selected=FALSE And FILTER into one active filter array
@@ -18,7 +18,7 @@ Public Sub PromptSaveChanges()
 				End If
 			End If
 			' Cleared whatever the answer, so the prompt is not shown again until another change.
-			.DocumentState.Changed = FALSE
+			.DocumentState.FilterChanged = FALSE
 		End If
 	End With
 End Sub

@@ -318,8 +318,8 @@ ParseError:
     If ValidateConditions(False, True) Then
       ' The filter is enabled directly when it is already enabled, when nothing has changed, or in
       ' Mode 1. Otherwise the user is asked to save first.
-      If AppContext.ActiveDocument.GetGridForm().DocumentState.FilterEnabled _
-        Or Not AppContext.ActiveDocument.GetGridForm().DocumentState.HasChanges _
+      If AppContext.ActiveDocument.GetGridForm().DocumentState.Active _
+        Or Not AppContext.ActiveDocument.GetGridForm().DocumentState.FilterChanged _
         Or ReportSettings.DocumentInfo.Mode = 1 Then
         SetFilterEnabled(True, False)
       Else
@@ -328,7 +328,7 @@ ParseError:
       CommandDispatcher.Dispatch(5020)
     Else
       ' On failure, the current enabled state is applied again unchanged.
-      SetFilterEnabled(AppContext.ActiveDocument.GetGridForm().DocumentState.FilterEnabled, False)
+      SetFilterEnabled(AppContext.ActiveDocument.GetGridForm().DocumentState.Active, False)
     End If
 
   End Sub

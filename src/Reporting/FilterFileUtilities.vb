@@ -131,7 +131,7 @@ Module FilterFileUtilities
             If f1.Exists Then
                 Dim ok As Boolean = script.Open(FileHelper.FileMode.Input, ScriptName, False)
                 ' The saved state replaces the active filter, then validation runs against it.
-                FilterEngine.LoadFilterState(My.Forms.MainForm.Settings.ActiveFilter, script)
+                FilterEngine.LoadFilterState(My.Forms.MainForm.Settings.Filter, script)
                 FilterEngine.RunValidation()
             End If
         Catch ex As Exception

@@ -138,6 +138,7 @@ Partial Friend NotInheritable Class ImportModels
         Dim ConditionComplete As Boolean
         Dim ConditionString As String
         Dim ConditionType As ConditionKind
+        Dim HasError As Boolean
         Dim ListLogic As LogicOperator
         Dim ListValues As String
         Dim RangeCombineType As CombineMode
@@ -160,6 +161,7 @@ Partial Friend NotInheritable Class ImportModels
     <Serializable()> Public Structure FilterType : Implements ICloneable
         Dim ConditionCombineType As CombineMode
         Dim Conditions() As FilterConditionType
+        Dim HasError As Boolean
         Dim NumConditions As Integer
         Dim Statement As String
 
@@ -215,10 +217,52 @@ Partial Friend NotInheritable Class ImportModels
     End Structure
 
     ''' <summary>
-    ''' Whether a sheet view is filtered.
+    ''' The filter of a data sheet: whether it is on (Active) and defined, its conditions, the
+    ''' parsed statement and the data it is evaluated on, the included and excluded row counts, and
+    ''' the change and display flags the filter window keeps.
     ''' </summary>
-    <Serializable()> Public Structure ViewStateInfo
-        Dim Active As Boolean
+    Public Class ViewStateInfo
+        Public Active As Boolean
+        Public HasFilter As Boolean
+        Public Filter As FilterType
+        Public ParseStates() As FormulaStateType
+        Public EvalData() As FormulaDataType
+        Public IncludedCount As Integer
+        Public ExcludedCount As Integer
+        Public IsValid As Boolean
+        Public FilterBuilt As Boolean
+        Public FilterChanged As Boolean
+        Public FilterBusy As Boolean
+        Public HideFlaggedRows As Boolean
+        Public IsDirty As Boolean
+        Public WindowActivating As Boolean
+    End Class
+
+    ''' <summary>
+    ''' A filter statement being parsed: its text, the parse position and error, the variable
+    ''' numbers it names (VN, from 1 to NumVarNamesInMath) and the value of the last evaluation.
+    ''' </summary>
+    <Serializable()> Public Structure FormulaStateType
+        Dim ErrorMessage As String
+        Dim NumVarNamesInMath As Integer
+        Dim PointerPos As Integer
+        Dim Result As Object
+        Dim Statement As String
+        Dim VN() As Integer
+    End Structure
+
+    ''' <summary>
+    ''' The data a filter statement is evaluated on: the variables read per row (VariableInfos, from
+    ''' 1 to TNumUsedRows), the row count, the row being evaluated, and IStart 1 once it parsed.
+    ''' </summary>
+    <Serializable()> Public Structure FormulaDataType
+        Dim ChunkSize As Integer
+        Dim CurrentRow As Integer
+        Dim IStart As Integer
+        Dim RowCount As Integer
+        Dim RowTotals As Integer
+        Dim TNumUsedRows As Integer
+        Dim VariableInfos() As DataTypes.ValueType
     End Structure
 
 End Class

@@ -167,11 +167,11 @@ Partial Module ReportPrinter
 			End If
 			If ReportSettings.ShowStatement <> 0 Then
 				Dim IXB As FENBEFEN.GridForm = AppContext.ActiveDocument.GetGridForm()
-				If IXB.DocumentState.HasStatement And IXB.DocumentState.StatementVisible Then
+				If IXB.DocumentState.HasFilter And IXB.DocumentState.Active Then
 					If i = 0 Then
 						WriteBlankLine(d)
 					End If
-					WriteCells(StringTable.GetString(452452), 0, IXB.DocumentState.Model.Statement, 0, d)
+					WriteCells(StringTable.GetString(452452), 0, IXB.DocumentState.Filter.Statement, 0, d)
 					i = 1
 				End If
 			End If

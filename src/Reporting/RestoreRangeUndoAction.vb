@@ -64,7 +64,7 @@ Friend NotInheritable Class RestoreRangeUndoAction : Inherits UndoAction
                     End If
                 End With
             End If
-            If ActiveDocument.Grid.DocumentState.IsFiltered Or ActiveDocument.Grid.SheetInfo.HasHiddenRows Then
+            If ActiveDocument.Grid.DocumentState.Active Or ActiveDocument.Grid.SheetInfo.HasHiddenRows Then
                 ' Uses the larger row count so navigation covers both the old and the new extent.
                 Dim rowsToShow As Integer = MathHelper.MaxOf(newDataRange.RowCount, oldDataRange.RowCount)
                 With newDataRange
