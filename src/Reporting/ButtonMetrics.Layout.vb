@@ -24,16 +24,17 @@ Partial Module ButtonMetrics
 
         ''' <summary>
         ''' Starts the next tab: its label width (spacing) and control width, and the top its first
-        ''' control is measured from (depth). The tab is marked to be arranged once when shown.
+        ''' control is measured from (depth). A tab pushed with arrange set is laid out again, once,
+        ''' when the panel is shown, so that hidden controls leave no gaps.
         ''' </summary>
-        Public Sub Push(ByVal spacing As Integer, ByVal width As Integer, Optional ByVal depth As Integer = 0)
+        Public Sub Push(ByVal spacing As Integer, ByVal width As Integer, Optional ByVal depth As Integer = 0, Optional ByVal arrange As Boolean = False)
             Rows += 1
             ReDim Preserve CellStyles(Rows)
             With CellStyles(Rows)
                 .Spacing = spacing
                 .Width = width
                 .Depth = depth
-                .IsHidden = True
+                .IsHidden = arrange
                 .IsRequired = True
             End With
             Me.Spacing = spacing
@@ -46,6 +47,10 @@ Partial Module ButtonMetrics
             ShowTotals = False
             IsBold = False
             IsItalic = False
+        End Sub
+
+        Public Sub Push(ByVal spacing As Integer, ByVal width As Integer, ByVal arrange As Boolean)
+            Push(spacing, width, 0, arrange)
         End Sub
 
         ''' <summary>Sets the label width (kept by later headings) and the control width; 0 keeps either.</summary>

@@ -196,7 +196,7 @@ Friend NotInheritable Class ClipboardUndoAction
         ' If the sheet no longer holds the range, nothing is restored and False is returned.
         If p.IsValidRange(Me._sheet, False) = True Then
             If Me._savedCellData <> "" Then
-                FilterFileUtilities.ReadRangeFromTempFile(Me._sheet, Me._selectedRanges(0), Me._savedCellData, False)
+                FilterFileUtilities.RestoreRangeFromTempFile(Me._sheet, Me._selectedRanges(0), Me._savedCellData, False)
             End If
         Else
             Return False

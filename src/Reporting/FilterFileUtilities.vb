@@ -39,6 +39,29 @@ Module FilterFileUtilities
     End Function
 
     ''' <summary>
+    ''' Puts a range saved by WriteRangeToTempFile back into the same cells, in the order it was
+    ''' written, and removes the file afterwards when deleteFile is set. A missing file leaves the
+    ''' sheet unchanged.
+    ''' </summary>
+    Public Sub RestoreRangeFromTempFile(ByRef sheetView1 As SheetView, ByVal RangeInput As CellRange, ByVal FileName As String, ByVal deleteFile As Boolean)
+        Dim script As New FileListReader
+        Try
+            If New IO.FileInfo(FileName).Exists Then
+                Dim ok As Boolean = script.Open(FileHelper.FileMode.Input, FileName, False)
+                For j As Integer = RangeInput.Column To RangeInput.Column + RangeInput.ColumnCount - 1
+                    For i As Integer = RangeInput.Row To RangeInput.Row + RangeInput.RowCount - 1
+                        CellWriter.ReadCellValue(script, i + 1, j + 1, sheetView1)
+                    Next
+                Next
+            End If
+        Catch ex As Exception
+            Cursor.Current = Cursors.Default
+        End Try
+        Dim ok1 As Boolean = script.Close()
+        If deleteFile Then FileHelper.DeleteFile(FileName)
+    End Sub
+
+    ''' <summary>
     ''' Writes the count first, then the column, operation and value of each condition. A reader
     ''' needs the count to know how many records follow.
     ''' </summary>

@@ -247,7 +247,7 @@ Friend NotInheritable Class FocusUndoAction
             If curRange.IsValidRange(Me._sheet, False) = True Then
                 ' An empty entry means that block was never saved, so it is left as it is.
                 If Me._savedCellData(selCnt) <> "" Then
-                    FilterFileUtilities.ReadRangeFromTempFile(Me._sheet, Me.SelectedRanges(selCnt), Me._savedCellData(selCnt), False)
+                    FilterFileUtilities.RestoreRangeFromTempFile(Me._sheet, Me.SelectedRanges(selCnt), Me._savedCellData(selCnt), False)
                 End If
             Else
                 'must exit, the range is no longer valid
