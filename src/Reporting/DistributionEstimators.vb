@@ -225,8 +225,8 @@ Module DistributionEstimators
         Dim k As Integer
         For k = 0 To 6
             results.Samples(k).Mean = -1.7E+308
-            results.Samples(k).StandardDeviation = -1.7E+308
-            results.Samples(k).N = 0.0
+            results.Samples(k).StdDev = -1.7E+308
+            results.Samples(k).Count = 0.0
         Next
         results.Result53 = -1.7E+308
         results.Result54 = -1.7E+308

@@ -36,9 +36,9 @@ Partial Friend NotInheritable Class GroupTableBuilder
             _rowValues(2) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Count, StringTable.GetString(5586))
             ' Mean direction and its limits are converted from degrees to the chosen unit. The
             ' MeanLength values below are printed without conversion.
-            _rowValues(3) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, GroupRows(_groupIndex).MeanDirection.Value, _options.DataType), _numberFormat)
-            _rowValues(4) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, GroupRows(_groupIndex).MeanDirection.Lower, _options.DataType), _numberFormat)
-            _rowValues(5) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, GroupRows(_groupIndex).MeanDirection.Upper, _options.DataType), _numberFormat)
+            _rowValues(3) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, GroupRows(_groupIndex).DirectionLimits.Value, _options.DataType), _numberFormat)
+            _rowValues(4) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, GroupRows(_groupIndex).DirectionLimits.Lower, _options.DataType), _numberFormat)
+            _rowValues(5) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, GroupRows(_groupIndex).DirectionLimits.Upper, _options.DataType), _numberFormat)
             _rowValues(6) = ValueFormatter.FormatValue(GroupRows(_groupIndex).MeanLength.Value, _numberFormat)
             _rowValues(7) = ValueFormatter.FormatValue(GroupRows(_groupIndex).MeanLength.Lower, _numberFormat)
             _rowValues(8) = ValueFormatter.FormatValue(GroupRows(_groupIndex).MeanLength.Upper, _numberFormat)

@@ -314,5 +314,34 @@ Public Sub ComputeMannWhitney(ByRef d As Boundaries.MannWhitneytype)
 
     End Sub
 
+''' <summary>
+''' Exact probability, without ties, that the U of the first of two groups of n1 and n2 values
+''' (its rank sum less n1(n1 + 1)/2) is at most the one observed.
+''' </summary>
+Private Function MannWhitneyExactProbability(ByVal n1 As Integer, ByVal n2 As Integer, ByVal rankSum As Double) As Double
+        Dim u As Integer = CInt(Math.Floor(rankSum - n1 * (n1 + 1) / 2.0#))
+        ' counts(i, j, k): orderings of i and j values with U = k. The largest value either comes
+        ' from the first group, adding j to U, or from the second group, adding nothing.
+        Dim counts(n1, n2, n1 * n2) As Double
+        Dim i, j, k As Integer
+        For i = 0 To n1
+            For j = 0 To n2
+                If i = 0 Or j = 0 Then
+                    counts(i, j, 0) = 1
+                Else
+                    For k = 0 To i * j
+                        counts(i, j, k) = counts(i, j - 1, k) + If(k >= j, counts(i - 1, j, k - j), 0)
+                    Next k
+                End If
+            Next j
+        Next i
+        Dim below, total As Double
+        For k = 0 To n1 * n2
+            total = total + counts(n1, n2, k)
+            If k <= u Then below = below + counts(n1, n2, k)
+        Next k
+        Return below / total
+End Function
+
 End Module
 End Namespace
