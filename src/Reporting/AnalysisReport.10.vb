@@ -32,17 +32,17 @@ Partial Friend NotInheritable Class AnalysisReport
         ReportPrinter.WriteCells(StringTable.GetString(950182), 0, Hint, 0, StringTable.GetString(1111197), 0, ReportState.Summary.XMissing, 0, HeTestKind)
         ReportPrinter.WriteCells(StringTable.GetString(1111230), 0, ReportState.NumYVars, 0, StringTable.GetString(1111269), 0, ReportState.Summary.FMissing, 0, HeTestKind)
         ReportPrinter.WriteCells(StringTable.GetString(1111310), 0, ReportState.NumZVars, 0, StringTable.GetString(959022), 0, ReportState.Summary.YMissing, 0, HeTestKind)
-        ReportPrinter.WriteCells(StringTable.GetString(959300), 0, ValueFormatter.FormatValue(ReportState.PrimaryStatistic, HeaderText), Alignment, StringTable.GetString(1111357), 0, ReportState.Counts(0), 0, HeTestKind)
-        ReportPrinter.WriteCells(StringTable.GetString(1111404), 0, ValueFormatter.FormatValue(ReportState.SecondaryStatistic, SubtitleText), Alignment, StringTable.GetString(950035), 0, ReportState.Weights(0), 0, HeTestKind)
+        ReportPrinter.WriteCells(StringTable.GetString(959300), 0, ValueFormatter.FormatValue(ReportState.FitStatistic, HeaderText), Alignment, StringTable.GetString(1111357), 0, ReportState.Counts(0), 0, HeTestKind)
+        ReportPrinter.WriteCells(StringTable.GetString(1111404), 0, ValueFormatter.FormatValue(ReportState.ScaleStatistic, SubtitleText), Alignment, StringTable.GetString(950035), 0, ReportState.Weights(0), 0, HeTestKind)
         ' The tolerance is narrowed to Single before it is printed.
-        ReportPrinter.WriteCells(StringTable.GetString(1111421), 0, CSng(ReportState.Tolerance), Alignment, StringTable.GetString(1111458), 0, ReportState.RunCount, 0, HeTestKind)
-        ReportPrinter.WriteCells(StringTable.GetString(1111501), 0, ReportState.Threshold, Alignment, StringTable.GetString(959193), 0, ReportState.StepCount, 0, HeTestKind)
-        ReportPrinter.WriteCells(StringTable.GetString(1111538), 0, IndexTable.NumBs, Alignment, StringTable.GetString(898532), 0, ReportState.OptionValue, 0, HeTestKind)
-        ReportPrinter.WriteCells(StringTable.GetString(1111559), 0, ReportState.StatusText, 0, HeTestKind)
-        If ReportState.ModelKind > 0 Then
+        ReportPrinter.WriteCells(StringTable.GetString(1111421), 0, CSng(ReportState.Deviance), Alignment, StringTable.GetString(1111458), 0, ReportState.DegreesOfFreedom, 0, HeTestKind)
+        ReportPrinter.WriteCells(StringTable.GetString(1111501), 0, ReportState.ChiSquare, Alignment, StringTable.GetString(959193), 0, ReportState.ChiSquareDf, 0, HeTestKind)
+        ReportPrinter.WriteCells(StringTable.GetString(1111538), 0, _subModel.NumBs, Alignment, StringTable.GetString(898532), 0, ReportState.Iterations, 0, HeTestKind)
+        ReportPrinter.WriteCells(StringTable.GetString(1111559), 0, ReportState.Message, 0, HeTestKind)
+        If ReportState.IError > 0 Then
             ReportPrinter.WriteCells(StringTable.GetString(1111572), 0, Message, 0, HeTestKind)
         End If
-        If IndexTable.CSeparation = 1 Then
+        If _subModel.CSeparation = 1 Then
             ReportPrinter.WriteBlankLine(HeTestKind)
             ' The same text opens and closes each note block.
             ReportPrinter.WriteCells(StringTable.GetString(1111619), 0, HeTestKind)
@@ -52,7 +52,7 @@ Partial Friend NotInheritable Class AnalysisReport
             ReportPrinter.WriteCells(StringTable.GetString(1112323), 0, HeTestKind)
             ReportPrinter.WriteCells(StringTable.GetString(1111619), 0, HeTestKind)
         End If
-        If IndexTable.QSeparation = 1 Then
+        If _subModel.QSeparation = 1 Then
             ReportPrinter.WriteBlankLine(HeTestKind)
             ReportPrinter.WriteCells(StringTable.GetString(1111619), 0, HeTestKind)
             ReportPrinter.WriteCells(StringTable.GetString(1112467), 0, HeTestKind)
@@ -106,9 +106,9 @@ Partial Friend NotInheritable Class AnalysisReport
                 If ReportState.ModelType = 1 Then
                     ' Rows and columns go through the same index maps, so the last row and the
                     ' last column both print the total entries.
-                    CellValues(Nodes + 1, LabelCount + 1 - 1) = ReportState.PrimaryMatrix(Offsets(Nodes), ColumnIndexes(LabelCount))
+                    CellValues(Nodes + 1, LabelCount + 1 - 1) = ReportState.ClassificationTable1(Offsets(Nodes), ColumnIndexes(LabelCount))
                 Else
-                    CellValues(Nodes + 1, LabelCount + 1 - 1) = ReportState.AlternateMatrix(Offsets(Nodes), ColumnIndexes(LabelCount))
+                    CellValues(Nodes + 1, LabelCount + 1 - 1) = ReportState.ClassificationTable2(Offsets(Nodes), ColumnIndexes(LabelCount))
                 End If
             Next
         Next
@@ -147,22 +147,22 @@ Partial Friend NotInheritable Class AnalysisReport
         ' Index 0 is the total and is left out, so only the category diagonal is summed.
         For ItemIndex = 1 To ReportState.GroupCount
             If ReportState.ModelType = 1 Then
-                Gamma = Gamma + ReportState.PrimaryMatrix(ItemIndex, ItemIndex)
+                Gamma = Gamma + ReportState.ClassificationTable1(ItemIndex, ItemIndex)
             Else
-                Gamma = Gamma + ReportState.AlternateMatrix(ItemIndex, ItemIndex)
+                Gamma = Gamma + ReportState.ClassificationTable2(ItemIndex, ItemIndex)
             End If
         Next
         If ReportState.ModelType = 1 Then
             ' With a grand total of zero or less, the share is 0 rather than a division by zero. A
             ' diagonal of 40 + 30 + 10 over a total of 100 gives 0.8.
-            If ReportState.PrimaryMatrix(0, 0) > 0 Then
-                Curvature = Gamma / ReportState.PrimaryMatrix(0, 0)
+            If ReportState.ClassificationTable1(0, 0) > 0 Then
+                Curvature = Gamma / ReportState.ClassificationTable1(0, 0)
             Else
                 Curvature = 0
             End If
         Else
-            If ReportState.AlternateMatrix(0, 0) > 0 Then
-                Curvature = Gamma / ReportState.AlternateMatrix(0, 0)
+            If ReportState.ClassificationTable2(0, 0) > 0 Then
+                Curvature = Gamma / ReportState.ClassificationTable2(0, 0)
             Else
                 Curvature = 0
             End If

@@ -121,12 +121,12 @@ Partial Friend NotInheritable Class AnalysisReport
                 Call ReportPrinter.Invoke(StringTable.GetString(352848), 0, StringTable.GetString(899406), 0, StringTable.GetString(899415), 0, StringTable.GetString(951528), 0, StringTable.GetString(817308), 0, StringTable.GetString(951543), 0, HeTestKind)
 
             Case 2
-                Call ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(201726), 0, StringTable.GetString(128886), 0, StringTable.GetString(416322) + Parameters2.RefGroupLabel + StringTable.GetString(29085), 0, StringTable.GetString(416393) + Parameters2.RefGroupLabel + StringTable.GetString(29085), 0, StringTable.GetString(1113344), 0, HeTestKind)
+                Call ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(201726), 0, StringTable.GetString(128886), 0, StringTable.GetString(416322) + Parameters2.ConfidenceText + StringTable.GetString(29085), 0, StringTable.GetString(416393) + Parameters2.ConfidenceText + StringTable.GetString(29085), 0, StringTable.GetString(1113344), 0, HeTestKind)
                 Call ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(821983), 0, StringTable.GetString(340974), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, StringTable.GetString(824648), 0, HeTestKind)
                 Call ReportPrinter.Invoke(StringTable.GetString(352848), 0, StringTable.GetString(899406), 0, StringTable.GetString(899415), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, StringTable.GetString(951543), 0, HeTestKind)
 
             Case 3
-                Call ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(201726), 0, StringTable.GetString(1113344), 0, StringTable.GetString(416322) + Parameters2.RefGroupLabel + StringTable.GetString(29085), 0, StringTable.GetString(416393) + Parameters2.RefGroupLabel + StringTable.GetString(29085), 0, HeTestKind)
+                Call ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(201726), 0, StringTable.GetString(1113344), 0, StringTable.GetString(416322) + Parameters2.ConfidenceText + StringTable.GetString(29085), 0, StringTable.GetString(416393) + Parameters2.ConfidenceText + StringTable.GetString(29085), 0, HeTestKind)
                 Call ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(821983), 0, StringTable.GetString(824648), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, HeTestKind)
                 Call ReportPrinter.Invoke(StringTable.GetString(352848), 0, StringTable.GetString(899406), 0, StringTable.GetString(951543), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, HeTestKind)
 

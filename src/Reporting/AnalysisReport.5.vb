@@ -57,8 +57,8 @@ Partial Friend NotInheritable Class AnalysisReport
                 ' For any group count other than 2, Entries(1) to Entries(4) stay Nothing, and the
                 ' three header rows print those cells empty.
                 If Parameters2.GroupCount = 2 Then
-                    Entries(1) = StringTable.GetString(416322) & Parameters2.SSL & StringTable.GetString(29085)
-                    Entries(2) = StringTable.GetString(416393) & Parameters2.SSL & StringTable.GetString(29085)
+                    Entries(1) = StringTable.GetString(416322) & Parameters2.ConfidenceText & StringTable.GetString(29085)
+                    Entries(2) = StringTable.GetString(416393) & Parameters2.ConfidenceText & StringTable.GetString(29085)
                     Entries(3) = StringTable.GetString(840363)
                     Entries(4) = StringTable.GetString(823061)
                 End If

@@ -54,7 +54,7 @@ Partial Friend NotInheritable Class AnalysisState
                 ' A missing or non-numeric entry reuses the last numeric value, or 0 if none came
                 ' before it. Example: items "0.5" and "x" with three active Xs give B = 0.5, 0.5,
                 ' 0.5.
-                RowsLoaded = StringSplitter.SplitItems(project.EstConstantExprs, items)
+                RowsLoaded = StringSplitter.SplitItems(project.IniBetas, items)
                 xbhatm1 = 0
                 For i = 1 To Model.NumActiveXs
                     If i <= RowsLoaded Then
@@ -243,7 +243,7 @@ Partial Friend NotInheritable Class AnalysisState
             Case 4
                 ReportPrinter.WriteCells(StringTable.GetString(950567), 0, ValueFormatter.FormatValue(zz, _labels(2)), 0, StringTable.GetString(950584), 0, -1, 0, Heterogeneity)
             Case 5
-                ReportPrinter.WriteCells(StringTable.GetString(950567), 0, ValueFormatter.FormatValue(zz, _labels(2)), 0, StringTable.GetString(950609) & _model.EstConstantExprs, 0, Heterogeneity)
+                ReportPrinter.WriteCells(StringTable.GetString(950567), 0, ValueFormatter.FormatValue(zz, _labels(2)), 0, StringTable.GetString(950609) & _model.IniBetas, 0, Heterogeneity)
         End Select
         ReportPrinter.WriteSectionBreaks(Heterogeneity)
     End Sub

@@ -41,12 +41,12 @@ Partial Friend NotInheritable Class BestSubsetSelector
                 ReportPrinter.ApplyFormatting(Report, 1, 1)
                 ReportPrinter.Invoke(StringTable.GetString(796405), 0, StringTable.GetString(1150872), 0, StringTable.GetString(340974), 0, StringTable.GetString(1150895), 0, StringTable.GetString(799963), 0, StringTable.GetString(960031), 0, Report)
             Case 2
-                ReportPrinter.Invoke("", 0, StringTable.GetString(201726), 0, "", 0, StringTable.GetString(416322) & Data.ConfidenceLevel & StringTable.GetString(29085), 0, StringTable.GetString(416393) & Data.ConfidenceLevel & StringTable.GetString(29085), 0, StringTable.GetString(1113344), 0, Report)
+                ReportPrinter.Invoke("", 0, StringTable.GetString(201726), 0, "", 0, StringTable.GetString(416322) & Data.ConfidenceText & StringTable.GetString(29085), 0, StringTable.GetString(416393) & Data.ConfidenceText & StringTable.GetString(29085), 0, StringTable.GetString(1113344), 0, Report)
                 ReportPrinter.Invoke("", 0, StringTable.GetString(821983), 0, StringTable.GetString(128886), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, StringTable.GetString(824648), 0, Report)
                 ReportPrinter.ApplyFormatting(Report, 1, 1)
                 ReportPrinter.Invoke(StringTable.GetString(796405), 0, StringTable.GetString(1150872), 0, StringTable.GetString(340974), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, StringTable.GetString(960031), 0, Report)
             Case 3
-                ReportPrinter.Invoke("", 0, StringTable.GetString(201726), 0, StringTable.GetString(1113344), 0, StringTable.GetString(416322) & Data.ConfidenceLevel & StringTable.GetString(29085), 0, StringTable.GetString(416393) & Data.ConfidenceLevel & StringTable.GetString(29085), 0, Report)
+                ReportPrinter.Invoke("", 0, StringTable.GetString(201726), 0, StringTable.GetString(1113344), 0, StringTable.GetString(416322) & Data.ConfidenceText & StringTable.GetString(29085), 0, StringTable.GetString(416393) & Data.ConfidenceText & StringTable.GetString(29085), 0, Report)
                 ReportPrinter.Invoke("", 0, StringTable.GetString(821983), 0, StringTable.GetString(824648), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, Report)
                 ReportPrinter.ApplyFormatting(Report, 1, 1)
                 ReportPrinter.Invoke(StringTable.GetString(796405), 0, StringTable.GetString(1150872), 0, StringTable.GetString(960031), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, Report)

@@ -26,19 +26,19 @@ Partial Friend NotInheritable Class BestSubsetSelector
         Select Case LayerItems(4).Mat(0)
             Case 1
                 Data.NPred = 1
-                Data.YOrder = 1
+                Data.modelSubtype = 1
             Case 2
                 Data.NPred = 2
-                Data.YOrder = 1
+                Data.modelSubtype = 1
             Case 3
                 Data.NPred = 1
-                Data.YOrder = 0
+                Data.modelSubtype = 0
             Case 4
                 Data.NPred = 2
-                Data.YOrder = 0
+                Data.modelSubtype = 0
             Case Else
                 Data.NPred = 0
-                Data.YOrder = 0
+                Data.modelSubtype = 0
         End Select
 
         Data.DepVar = CInt(MathHelper.ReadDouble(LayerItems(125).Mat(0)))

@@ -115,9 +115,9 @@ Partial Friend NotInheritable Class BestSubsetSelector
                         Next GroupCount
                      Case 7
                         RawValues(3) = ValueFormatter.FormatValue(.ResidP, NoteText)
-                        RawValues(4) = ValueFormatter.FormatBar(Math.Abs(.ResidP), Data.residPRange, 15)
+                        RawValues(4) = ValueFormatter.FormatBar(Math.Abs(.ResidP), Data.ResidPMinMax, 15)
                         RawValues(5) = ValueFormatter.FormatValue(.ResidD, NoteText)
-                        RawValues(6) = ValueFormatter.FormatBar(Math.Abs(.ResidD), Data.residDRange, 15)
+                        RawValues(6) = ValueFormatter.FormatBar(Math.Abs(.ResidD), Data.ResidDMinMax, 15)
                         ' This keeps the largest Hat over all groups. Because Ratio starts at 0,
                         ' it never shows a negative value.
                         Ratio = 0
@@ -127,7 +127,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
                            End If
                         Next GroupCount
                         RawValues(7) = ValueFormatter.FormatValue(Ratio, NoteText)
-                        RawValues(8) = ValueFormatter.FormatBar(Math.Abs(Ratio), Data.hatRange, 15)
+                        RawValues(8) = ValueFormatter.FormatBar(Math.Abs(Ratio), Data.HatMinMax, 15)
                      Case 8
                         RepeatCount = 1
                         ' Each coefficient takes a value cell and a bar cell (3-4, 5-6, 7-8), so
@@ -135,25 +135,25 @@ Partial Friend NotInheritable Class BestSubsetSelector
                         For GroupCount = PageCount To SelectedRow
                            RepeatCount = RepeatCount + 2
                            RawValues(RepeatCount) = ValueFormatter.FormatValue(.DFBeta(Priority, GroupCount), OutputFilePath)
-                           RawValues(RepeatCount + 1) = ValueFormatter.FormatBar(Math.Abs(.DFBeta(Priority, GroupCount)), Data.betaRanges(GroupCount), 15)
+                           RawValues(RepeatCount + 1) = ValueFormatter.FormatBar(Math.Abs(.DFBeta(Priority, GroupCount)), Data.DFBetaMinMax(GroupCount), 15)
                         Next GroupCount
                      Case 9
                         If .CI(0) > 0 Then
                            RawValues(3) = ValueFormatter.FormatValue(.Hat(Priority), NoteText)
-                           RawValues(4) = ValueFormatter.FormatBar(Math.Abs(.Hat(Priority)), Data.hatRange, 15)
+                           RawValues(4) = ValueFormatter.FormatBar(Math.Abs(.Hat(Priority)), Data.HatMinMax, 15)
                            RawValues(5) = ValueFormatter.FormatValue(.DFC(Priority), NoteText)
-                           RawValues(6) = ValueFormatter.FormatBar(Math.Abs(.DFC(Priority)), Data.dfcRange, 15)
+                           RawValues(6) = ValueFormatter.FormatBar(Math.Abs(.DFC(Priority)), Data.DFCMinMax, 15)
                            RawValues(7) = ValueFormatter.FormatValue(.DFCBar(Priority), NoteText)
-                           RawValues(8) = ValueFormatter.FormatBar(Math.Abs(.DFCBar(Priority)), Data.dfcBarRange, 15)
+                           RawValues(8) = ValueFormatter.FormatBar(Math.Abs(.DFCBar(Priority)), Data.DFCBarMinMax, 15)
                         End If
                      Case 10
                         If .CI(0) > 0 Then
                            RawValues(3) = ValueFormatter.FormatValue(.Hat(Priority), NoteText)
-                           RawValues(4) = ValueFormatter.FormatBar(Math.Abs(.Hat(Priority)), Data.hatRange, 15)
+                           RawValues(4) = ValueFormatter.FormatBar(Math.Abs(.Hat(Priority)), Data.HatMinMax, 15)
                            RawValues(5) = ValueFormatter.FormatValue(.DFDev(Priority), NoteText)
-                           RawValues(6) = ValueFormatter.FormatBar(Math.Abs(.DFDev(Priority)), Data.dfDevRange, 15)
+                           RawValues(6) = ValueFormatter.FormatBar(Math.Abs(.DFDev(Priority)), Data.DFDevMinMax, 15)
                            RawValues(7) = ValueFormatter.FormatValue(.DFChi2(Priority), NoteText)
-                           RawValues(8) = ValueFormatter.FormatBar(Math.Abs(.DFChi2(Priority)), Data.dfChi2Range, 15)
+                           RawValues(8) = ValueFormatter.FormatBar(Math.Abs(.DFChi2(Priority)), Data.DFChi2MinMax, 15)
                         End If
                   End Select
                End If

@@ -307,6 +307,8 @@ Partial Module Cox
         Dim YCol As Integer
         Dim YColumn As Integer
         Dim ZValue As Double
+        Dim modelSubtype As Integer
+        Dim ObsWeights() As Double
     End Structure
 
     ''' <summary>
@@ -380,6 +382,7 @@ Partial Module Cox
         Dim DepVarNo As Integer
         Dim Design As CategoryModels.MdlModelType
         Dim DFError As Double
+        Dim DFForm As Integer
         Dim DFNoValue As Double
         Dim DiagMtx As String
         Dim ELabel As String
@@ -439,6 +442,7 @@ Partial Module Cox
         Dim Improvement As Double
         Dim IncludeSurvivalCurve As Integer
         Dim IndependentCount As Integer
+        Dim IniBetas As String
         Dim IniBetasType As Integer
         Dim InModel() As Integer
         Dim InputType As Integer
@@ -556,6 +560,7 @@ Partial Module Cox
         Dim NMiss As Integer
         Dim NoMainEffects As Integer
         Dim NOrder As Integer
+        Dim NOut As Integer
         Dim NrowsH0 As Integer
         Dim Nt As CategoryModels.MLCountType
         Dim NTime As Integer
@@ -564,6 +569,7 @@ Partial Module Cox
         Dim NullWeight As Double
         Dim NumActiveXs As Integer
         Dim NumAdjustVariables As Integer
+        Dim NumBadCensor As Integer
         Dim NumberOfFixed As Integer
         Dim NumberOfRows As Integer
         Dim NumberOfStrata As Integer
@@ -592,6 +598,7 @@ Partial Module Cox
         Dim NumIVF As Integer
         Dim NumIVNew As Integer
         Dim NumLT As Integer
+        Dim NumMissingStatus As Integer
         Dim NumParams As Integer
         Dim NumRows As Integer
         Dim NumRowsFiltered As Integer
@@ -642,6 +649,7 @@ Partial Module Cox
         Dim RelativeChange As Double
         Dim Report As CategoryModels.MdlModelType
         Dim ReportOrder As Integer
+        Dim ReportStart As Integer
         Dim ReportType As Integer
         Dim ResidualFlag As Integer
         Dim Resp As Integer
@@ -670,7 +678,9 @@ Partial Module Cox
         Dim SePtLabel As String
         Dim SePtVar As Integer
         Dim SePtVrRow As Integer
+        Dim ShowDetails As Integer
         Dim ShowExamples As Integer
+        Dim ShowGStats As Integer
         Dim SigArray() As Double
         Dim SingleTermModels As CategoryModels.MdlModelType
         Dim SLabel As String
@@ -692,6 +702,7 @@ Partial Module Cox
         Dim StrataCount As Integer
         Dim StrataName As String
         Dim StrataNames As String
+        Dim StrataSAdj As String
         Dim StrCensor As String
         Dim StrUncensor As String
         Dim SumCensor As Integer
@@ -746,6 +757,7 @@ Partial Module Cox
         Dim VarCount As Integer
         Dim VariableName As String
         Dim VariableOrderFlag As Integer
+        Dim VariableStrata As String
         Dim VarRatio As Double
         Dim VarS1 As Double
         Dim VarS2 As Double

@@ -200,7 +200,7 @@ Module CoxRegressionMethods
                 Next
             Case 5 '"User Sets"
                 numValues = StringSplitter.SplitValues( _
-                    project.UserBetas, _
+                    project.IniBetas, _
                     userValues)
 
                 lastValue = 0

@@ -32,15 +32,15 @@ Namespace Reporting
             ' turn on the caption. Any other code disables contrasts.
             Select Case _bandItems(4).ParagraphValues(0)
                 Case 1
-                    _dataSet.ContrastType = 1 : _dataSet.ContrastCaption = 1
+                    _dataSet.ContrastType = 1 : _dataSet.modelSubtype = 1
                 Case 2
-                    _dataSet.ContrastType = 2 : _dataSet.ContrastCaption = 1
+                    _dataSet.ContrastType = 2 : _dataSet.modelSubtype = 1
                 Case 3
-                    _dataSet.ContrastType = 1 : _dataSet.ContrastCaption = 0
+                    _dataSet.ContrastType = 1 : _dataSet.modelSubtype = 0
                 Case 4
-                    _dataSet.ContrastType = 2 : _dataSet.ContrastCaption = 0
+                    _dataSet.ContrastType = 2 : _dataSet.modelSubtype = 0
                 Case Else
-                    _dataSet.ContrastType = 0 : _dataSet.ContrastCaption = 0
+                    _dataSet.ContrastType = 0 : _dataSet.modelSubtype = 0
             End Select
 
             _dataSet.ManualOverride = CInt(MathHelper.ReadDouble(_bandItems(125).ParagraphValues(0)))

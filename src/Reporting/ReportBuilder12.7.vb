@@ -139,9 +139,9 @@ Namespace Reporting
                                     ' The bar uses the absolute value scaled to the dataset-wide
                                     ' range, so the sign appears only in the numeric column before
                                     ' it.
-                                    _rowValues(4) = ValueFormatter.FormatBar(Abs(.ResidP), _dataSet.residPRange, 15)
+                                    _rowValues(4) = ValueFormatter.FormatBar(Abs(.ResidP), _dataSet.ResidPMinMax, 15)
                                     _rowValues(5) = ValueFormatter.FormatValue(.ResidD, YFormat)
-                                    _rowValues(6) = ValueFormatter.FormatBar(Abs(.ResidD), _dataSet.residDRange, 15)
+                                    _rowValues(6) = ValueFormatter.FormatBar(Abs(.ResidD), _dataSet.ResidDMinMax, 15)
                                     ' Starting from 0 means the printed value is the largest
                                     ' positive leverage over all groups. If every hat value is
                                     ' zero or negative, it prints 0.
@@ -150,7 +150,7 @@ Namespace Reporting
                                         If .Hat(_rowCount) > Scale Then Scale = .Hat(_rowCount)
                                     Next _rowCount
                                     _rowValues(7) = ValueFormatter.FormatValue(Scale, YFormat)
-                                    _rowValues(8) = ValueFormatter.FormatBar(Abs(Scale), _dataSet.hatRange, 15)
+                                    _rowValues(8) = ValueFormatter.FormatBar(Abs(Scale), _dataSet.HatMinMax, 15)
                                 Case 8
                                     ' Each index takes two columns, a value and its bar, starting
                                     ' at column 3. Only three indices fit in columns 3 to 8 before
@@ -159,7 +159,7 @@ Namespace Reporting
                                     For _rowCount = _blockSize To _seriesCount
                                         _replicateCount = _replicateCount + 2
                                         _rowValues(_replicateCount) = ValueFormatter.FormatValue(.DFBeta(_sortOrder, _rowCount), _titleText)
-                                        _rowValues(_replicateCount + 1) = ValueFormatter.FormatBar(Abs(.DFBeta(_sortOrder, _rowCount)), _dataSet.betaRanges(_rowCount), 15)
+                                        _rowValues(_replicateCount + 1) = ValueFormatter.FormatBar(Abs(.DFBeta(_sortOrder, _rowCount)), _dataSet.DFBetaMinMax(_rowCount), 15)
                                     Next _rowCount
                                 Case 9
 
@@ -167,22 +167,22 @@ Namespace Reporting
                                     ' is known. Otherwise the row prints with these columns blank.
                                     If .CI(0) > 0 Then
                                         _rowValues(3) = ValueFormatter.FormatValue(.Hat(_sortOrder), YFormat)
-                                        _rowValues(4) = ValueFormatter.FormatBar(Abs(.Hat(_sortOrder)), _dataSet.hatRange, 15)
+                                        _rowValues(4) = ValueFormatter.FormatBar(Abs(.Hat(_sortOrder)), _dataSet.HatMinMax, 15)
                                         _rowValues(5) = ValueFormatter.FormatValue(.DFC(_sortOrder), YFormat)
-                                        _rowValues(6) = ValueFormatter.FormatBar(Abs(.DFC(_sortOrder)), _dataSet.dfcRange, 15)
+                                        _rowValues(6) = ValueFormatter.FormatBar(Abs(.DFC(_sortOrder)), _dataSet.DFCMinMax, 15)
                                         _rowValues(7) = ValueFormatter.FormatValue(.DFCBar(_sortOrder), YFormat)
-                                        _rowValues(8) = ValueFormatter.FormatBar(Abs(.DFCBar(_sortOrder)), _dataSet.dfcBarRange, 15)
+                                        _rowValues(8) = ValueFormatter.FormatBar(Abs(.DFCBar(_sortOrder)), _dataSet.DFCBarMinMax, 15)
                                     End If
 
                                 Case 10
 
                                     If .CI(0) > 0 Then
                                         _rowValues(3) = ValueFormatter.FormatValue(.Hat(_sortOrder), YFormat)
-                                        _rowValues(4) = ValueFormatter.FormatBar(Abs(.Hat(_sortOrder)), _dataSet.hatRange, 15)
+                                        _rowValues(4) = ValueFormatter.FormatBar(Abs(.Hat(_sortOrder)), _dataSet.HatMinMax, 15)
                                         _rowValues(5) = ValueFormatter.FormatValue(.DFDev(_sortOrder), YFormat)
-                                        _rowValues(6) = ValueFormatter.FormatBar(Abs(.DFDev(_sortOrder)), _dataSet.dfDevRange, 15)
+                                        _rowValues(6) = ValueFormatter.FormatBar(Abs(.DFDev(_sortOrder)), _dataSet.DFDevMinMax, 15)
                                         _rowValues(7) = ValueFormatter.FormatValue(.DFChi2(_sortOrder), YFormat)
-                                        _rowValues(8) = ValueFormatter.FormatBar(Abs(.DFChi2(_sortOrder)), _dataSet.dfChi2Range, 15)
+                                        _rowValues(8) = ValueFormatter.FormatBar(Abs(.DFChi2(_sortOrder)), _dataSet.DFChi2MinMax, 15)
                                     End If
                             End Select
                         End If

@@ -84,7 +84,7 @@ Partial Friend NotInheritable Class ReportBuilder23
 			Case 4
 				ReportPrinter.WriteCells(StringTable.GetString(950584), 0, -1, 0, _header)
 			Case 5
-				ReportPrinter.WriteCells(StringTable.GetString(950609) & _analysis.ChiPower, 0, _header)
+				ReportPrinter.WriteCells(StringTable.GetString(950609) & _analysis.IniBetas, 0, _header)
 		End Select
 
 		ReportPrinter.WriteSectionBreaks(_header)
