@@ -26,6 +26,15 @@ Friend Structure Analysis2
  Public Sigma As Double
  Public Lower As Double
  Public Upper As Double
+ Public CodingType As Integer
+ Public NumXs As Integer
+ Public SumExposure As Double
+ Public SumFreq As Double
+ Public SumLnGammaY As Double
+ Public SumY As Double
+ Public SumYLnExposure As Double
+ Public SumYLnY As Double
+ Public XIncludedInSub() As Integer
  ''' <summary>
  ''' The brackets are needed because Step is a Visual Basic keyword.
  ''' </summary>

@@ -6,10 +6,10 @@ Namespace Reporting
             ' response, +2 the frequency and +3 the exposure. _lowerLimits gathers
             ' frequency-weighted sums, _scales the running minimum and _offsets the running
             ' maximum.
-            ReDim _lowerLimits(_model.NumNumericXs + 3)
-            ReDim _scales(_model.NumNumericXs + 3)
-            ReDim _offsets(_model.NumNumericXs + 3)
-            For ActiveIndex = 1 To _model.NumNumericXs + 3
+            ReDim _lowerLimits(_model.Rounds + 3)
+            ReDim _scales(_model.Rounds + 3)
+            ReDim _offsets(_model.Rounds + 3)
+            For ActiveIndex = 1 To _model.Rounds + 3
                 ' Start at the extremes so the first accepted value replaces both the minimum and
                 ' the maximum.
                 _scales(ActiveIndex) = 1.7E+308
@@ -17,15 +17,15 @@ Namespace Reporting
             Next ActiveIndex
             _model.SumFreq = 0
             ReDim _extraValues(_groupCount)
-            ReDim _blockIndices(_model.NumXVars)
-            For ActiveIndex = 1 To _model.NumXVars
-                _blockIndices(ActiveIndex) = _model.Mdl.Vars(ActiveIndex).Var.VarNo
+            ReDim _blockIndices(_model.Outcomes)
+            For ActiveIndex = 1 To _model.Outcomes
+                _blockIndices(ActiveIndex) = _model.ModelType.Vars(ActiveIndex).Var.VarNo
             Next ActiveIndex
-            ReDim _model.Mdl.Cat(_model.NumCatXs)
-            _model.Obs.Total = 0
+            ReDim _model.ModelType.Cat(_model.Rows)
+            _model.CountType.Total = 0
             ReDim Rows(_bootstrapReps)
             _model.SumFreq = 0
-            _model.NumUsed = 0
+            _model.Kappa = 0
             For RowIndex = 1 To _bootstrapReps
                 ' Every 20th row yields to the UI and appends the row number to the notes.
                 If RowIndex Mod 20 = 0 Then
@@ -33,12 +33,12 @@ Namespace Reporting
                     NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(920181) & CStr(RowIndex))
                 End If
                 If FilterEngine.IsRowAllowed(RowIndex) Then
-                    CellWriter.ReadRecord(RowIndex, _model.NumXVars, _valueTypes, _extraValues, _cellCount)
+                    CellWriter.ReadRecord(RowIndex, _model.Outcomes, _valueTypes, _extraValues, _cellCount)
                     ' Nonzero marks the row for skipping: a numeric predictor equal to -1.7E+308
                     ' or an empty non-numeric one.
                     _stageCount = 0
                     If _cellCount > 0 Then
-                        For ActiveIndex = 1 To _model.Mdl.NumXVars
+                        For ActiveIndex = 1 To _model.ModelType.NumXVars
                             If IsNumeric(_extraValues(_blockIndices(ActiveIndex))) Then
                                 If _extraValues(_blockIndices(ActiveIndex)) = -1.7E+308 Then
                                     _stageCount = 1
@@ -51,33 +51,33 @@ Namespace Reporting
                         Next ActiveIndex
                     End If
                     If _stageCount = 0 Then
-                        _model.Obs.Total = _model.Obs.Total + 1
+                        _model.CountType.Total = _model.CountType.Total + 1
                         ' Kept rows are packed by Obs.Total, not by RowIndex, and .Index records
                         ' the source row.
-                        With Rows(_model.Obs.Total)
+                        With Rows(_model.CountType.Total)
                             .Index = RowIndex
-                            ReDim .Values2(_model.NumNumericXs + _model.Mdl.Intercept)
-                            ReDim .Ids(_model.NumCatXs)
+                            ReDim .Values2(_model.Rounds + _model.ModelType.Intercept)
+                            ReDim .Ids(_model.Rows)
                             ' With an intercept, column 1 is the constant 1 and numeric predictors
                             ' shift up by one.
-                            If _model.Mdl.Intercept <> 0 Then .Values2(1) = 1
-                            If _model.NumNumericXs > 0 Then
-                                For ActiveIndex = 1 To _model.NumNumericXs
-                                    _activeIndex = ActiveIndex + _model.Mdl.Intercept
+                            If _model.ModelType.Intercept <> 0 Then .Values2(1) = 1
+                            If _model.Rounds > 0 Then
+                                For ActiveIndex = 1 To _model.Rounds
+                                    _activeIndex = ActiveIndex + _model.ModelType.Intercept
                                     .Values2(_activeIndex) = CDbl(_extraValues(_blockIndices(ActiveIndex)))
                                 Next ActiveIndex
                             End If
-                            If _model.NumCatXs > 0 Then
-                                For _startRow = 1 To _model.NumCatXs
-                                    _pageCount = _startRow + _model.NumNumericXs
+                            If _model.Rows > 0 Then
+                                For _startRow = 1 To _model.Rows
+                                    _pageCount = _startRow + _model.Rounds
                                     ' Ids receives the category's position in first-seen order and
                                     ' is remapped after sorting.
-                                    LogLinearModelHelpers.AddUniqueObject(_extraValues(_model.Mdl.Vars(_pageCount).Var.VarNo), _model.Mdl.Vars(_pageCount).Var.DataType, _model.Mdl.Cat(_startRow).NumC, _model.Mdl.Cat(_startRow).C, Rows(_model.Obs.Total).Ids(_startRow))
+                                    LogLinearModelHelpers.AddUniqueObject(_extraValues(_model.ModelType.Vars(_pageCount).Var.VarNo), _model.ModelType.Vars(_pageCount).Var.DataType, _model.ModelType.Cat(_startRow).NumC, _model.ModelType.Cat(_startRow).C, Rows(_model.CountType.Total).Ids(_startRow))
                                 Next _startRow
                             End If
                             .Rank = 0
-                            If _model.FreqVarNo > 0 Then
-                                .Gamma = CDbl(_extraValues(_model.FreqVarNo))
+                            If _model.Samples > 0 Then
+                                .Gamma = CDbl(_extraValues(_model.Samples))
                                 ' A non-positive frequency keeps the row in Rows but flags it
                                 ' through .Rank and zeroes its weight, so it adds nothing to any
                                 ' sum.
@@ -89,8 +89,8 @@ Namespace Reporting
                                 .Gamma = 1
                             End If
                             .Steps = 0
-                            If _model.ExposureVar > 0 Then
-                                .Weight = CDbl(_extraValues(_model.ExposureVarNo))
+                            If _model.Stage > 0 Then
+                                .Weight = CDbl(_extraValues(_model.Cohort))
                                 ' A non-positive exposure is flagged and replaced by 1, so
                                 ' Log(.Weight) adds 0.
                                 If .Weight <= 0 Then
@@ -100,7 +100,7 @@ Namespace Reporting
                             Else
                                 .Weight = 1
                             End If
-                            .Scale = CDbl(_extraValues(_model.YVarNo))
+                            .Scale = CDbl(_extraValues(_model.Timeout))
                             ' A negative response is flagged and LogGamma is not called for it.
                             If .Scale < 0 Then
                                 .Flags = 1
@@ -111,7 +111,7 @@ Namespace Reporting
                                 .Shrinkage = MathHelper.LogGamma(.Scale + 1)
                             End If
                             If .Rank = 0 And .Flags = 0 Then
-                                _model.NumUsed = _model.NumUsed + 1
+                                _model.Kappa = _model.Kappa + 1
                                 _model.SumFreq = _model.SumFreq + .Gamma
                                 _model.SumLnGammaY = _model.SumLnGammaY + .Shrinkage * .Gamma
                                 ' At y = 0, y ln y is taken as 0 because Log(0) is not finite.
@@ -121,7 +121,7 @@ Namespace Reporting
                                 _model.SumExposure = _model.SumExposure + .Weight * .Gamma
                                 _model.SumYLnExposure = _model.SumYLnExposure + .Scale * Math.Log(.Weight) * .Gamma
                                 _model.SumY = _model.SumY + .Scale * .Gamma
-                                For ActiveIndex = 1 To _model.NumNumericXs
+                                For ActiveIndex = 1 To _model.Rounds
                                     ' Minimum and maximum ignore frequency. Only the sum is
                                     ' weighted.
                                     _standardError = CDbl(_extraValues(_valueTypes(ActiveIndex).VarNo))
@@ -129,18 +129,18 @@ Namespace Reporting
                                     If _standardError > _offsets(ActiveIndex) Then _offsets(ActiveIndex) = _standardError
                                     _lowerLimits(ActiveIndex) += _standardError * .Gamma
                                 Next ActiveIndex
-                                _activeIndex = _model.NumNumericXs + 1
+                                _activeIndex = _model.Rounds + 1
                                 _lowerLimits(_activeIndex) = _lowerLimits(_activeIndex) + .Scale * .Gamma
                                 If .Scale < _scales(_activeIndex) Then _scales(_activeIndex) = .Scale
                                 If .Scale > _offsets(_activeIndex) Then _offsets(_activeIndex) = .Scale
-                                If _model.FreqStats > 0 Then
-                                    _activeIndex = _model.NumNumericXs + 2
+                                If _model.Repeats > 0 Then
+                                    _activeIndex = _model.Rounds + 2
                                     _lowerLimits(_activeIndex) += .Gamma
                                     If .Gamma < _scales(_activeIndex) Then _scales(_activeIndex) = .Gamma
                                     If .Gamma > _offsets(_activeIndex) Then _offsets(_activeIndex) = .Gamma
                                 End If
-                                If _model.ExposureStats > 0 Then
-                                    _activeIndex = _model.NumNumericXs + 3
+                                If _model.Stage > 0 Then
+                                    _activeIndex = _model.Rounds + 3
                                     _lowerLimits(_activeIndex) += .Weight * .Gamma
                                     If .Weight < _scales(_activeIndex) Then _scales(_activeIndex) = .Weight
                                     If .Weight > _offsets(_activeIndex) Then _offsets(_activeIndex) = .Weight
@@ -153,57 +153,57 @@ Namespace Reporting
             ProgressReporter.DoEvents2()
             ' If SumFreq > 0, some row has a positive frequency and an exposure above 0, so
             ' SumExposure is nonzero before the division below.
-            If _model.Obs.Total <= 0 Or _model.SumFreq <= 0 Then
-                _model.ErrorMessage = StringTable.GetString(949624)
+            If _model.CountType.Total <= 0 Or _model.SumFreq <= 0 Then
+                _model.Model = StringTable.GetString(949624)
                 Exit Sub
             End If
             ' Example: counts 2 and 4 with exposures 1 and 3 give 6 / 4 = 1.5.
-            _model.NullRate = _model.SumY / _model.SumExposure
+            _model.Ratio = _model.SumY / _model.SumExposure
             ' Poisson log-likelihood at a single common rate: Σy·ln t + ln(rate)·Σy − rate·Σt −
             ' Σln y!, each term weighted by frequency.
-            _model.NullLogLikelihood = _model.SumYLnExposure + Math.Log(Math.Abs(_model.NullRate)) * _model.SumY - _model.NullRate * _model.SumExposure - _model.SumLnGammaY
+            _model.Variance = _model.SumYLnExposure + Math.Log(Math.Abs(_model.Ratio)) * _model.SumY - _model.Ratio * _model.SumExposure - _model.SumLnGammaY
             ' Each y is fitted exactly: Σy ln y − Σy − Σln y!.
-            _model.SaturatedLogLikelihood = _model.SumYLnY - _model.SumY - _model.SumLnGammaY
+            _model.Sigma = _model.SumYLnY - _model.SumY - _model.SumLnGammaY
             ' Trims Rows to the kept rows. This must come after the loop has counted them.
-            ReDim Preserve Rows(_model.Obs.Total)
-            If _model.NumCatXs > 0 Then
-                For ActiveIndex = 1 To _model.NumCatXs
-                    ColumnIndex = ActiveIndex + _model.NumNumericXs
+            ReDim Preserve Rows(_model.CountType.Total)
+            If _model.Rows > 0 Then
+                For ActiveIndex = 1 To _model.Rows
+                    ColumnIndex = ActiveIndex + _model.Rounds
                     ' CIS maps each first-seen position to its sorted position. The rows are
                     ' remapped only after every factor is sorted.
-                    ColumnWriter.SortCategories(_model.Mdl.Cat(ActiveIndex).NumC, _model.Mdl.Cat(ActiveIndex).C, _model.Mdl.Vars(ColumnIndex).RefFlag, _model.Mdl.Vars(ColumnIndex).Ref, _model.Mdl.Cat(ActiveIndex).CI, _model.Mdl.Cat(ActiveIndex).CIS)
-                    ColumnWriter.TabulateCategories(_model.Mdl.Cat(ActiveIndex).NumC, _model.Mdl.Cat(ActiveIndex).C, _model.Mdl.Cat(ActiveIndex).CI, _model.Mdl.Cat(ActiveIndex).CIS, _model.Mdl.Vars(ColumnIndex).Var)
-                    _model.Mdl.Vars(ColumnIndex).NumLevels = _model.Mdl.Cat(ActiveIndex).NumC
+                    ColumnWriter.SortCategories(_model.ModelType.Cat(ActiveIndex).NumC, _model.ModelType.Cat(ActiveIndex).C, _model.ModelType.Vars(ColumnIndex).RefFlag, _model.ModelType.Vars(ColumnIndex).Ref, _model.ModelType.Cat(ActiveIndex).CI, _model.ModelType.Cat(ActiveIndex).CIS)
+                    ColumnWriter.TabulateCategories(_model.ModelType.Cat(ActiveIndex).NumC, _model.ModelType.Cat(ActiveIndex).C, _model.ModelType.Cat(ActiveIndex).CI, _model.ModelType.Cat(ActiveIndex).CIS, _model.ModelType.Vars(ColumnIndex).Var)
+                    _model.ModelType.Vars(ColumnIndex).NumLevels = _model.ModelType.Cat(ActiveIndex).NumC
                 Next ActiveIndex
-                For _seedValue = 1 To _model.Obs.Total
+                For _seedValue = 1 To _model.CountType.Total
                     With Rows(_seedValue)
-                        For ActiveIndex = 1 To _model.NumCatXs
-                            .Ids(ActiveIndex) = _model.Mdl.Cat(ActiveIndex).CIS(.Ids(ActiveIndex))
+                        For ActiveIndex = 1 To _model.Rows
+                            .Ids(ActiveIndex) = _model.ModelType.Cat(ActiveIndex).CIS(.Ids(ActiveIndex))
                         Next ActiveIndex
                     End With
                 Next _seedValue
-                ModelBuilder2.SetCategoryCoding(1, _model.NumNumericXs, _model.NumCatXs, _model.CodingType, _categoryType, _model.Mdl)
+                ModelBuilder2.SetCategoryCoding(1, _model.Rounds, _model.Rows, _model.CodingType, _categoryType, _model.ModelType)
             End If
             ' Category coding reports problems through FormError and does not raise an exception.
-            If Len(_model.Mdl.FormError) > 0 Then
-                _model.ErrorMessage = _model.Mdl.FormError
+            If Len(_model.ModelType.FormError) > 0 Then
+                _model.Model = _model.ModelType.FormError
                 Exit Sub
             End If
-            LogLinearModelHelpers.BuildTerms(_model.Mdl)
-            If Len(_model.Mdl.FormError) > 0 Then
-                _model.ErrorMessage = _model.Mdl.FormError
+            LogLinearModelHelpers.BuildTerms(_model.ModelType)
+            If Len(_model.ModelType.FormError) > 0 Then
+                _model.Model = _model.ModelType.FormError
                 Exit Sub
             End If
-            ModelBuilder2.BuildContrasts(_model.NumNumericXs, _model.NumCatXs, _model.Mdl)
-            _model.NumXs = _model.Mdl.NumXs
+            ModelBuilder2.BuildContrasts(_model.Rounds, _model.Rows, _model.ModelType)
+            _model.NumXs = _model.ModelType.NumXs
             ModelFitter.EstimateModel(_model, Rows)
-            _subModel.NumActiveXs = _model.Mdl.NumXs
+            _subModel.NumActiveXs = _model.ModelType.NumXs
             ' Every fitted column starts active, as an identity mapping.
             ReDim _subModel.ActiveIndex(_subModel.NumActiveXs)
             For ActiveIndex = 1 To _subModel.NumActiveXs
                 _subModel.ActiveIndex(ActiveIndex) = ActiveIndex
             Next ActiveIndex
-            If Len(_model.ErrorMessage) > 0 Then
+            If Len(_model.Model) > 0 Then
                 Exit Sub
             End If
         End Sub

@@ -12,22 +12,22 @@ Namespace Reporting
             '  of the algorithm normally used by RENLEVO. The loop, GO TO
             '  structure was chosen to make the FORTRAN to VB translation.
 
-            If _model.SearchMethod = 0 Then
-                ReDim _model.XIncludedInSub(_model.ModelDef.NumXs)
-                _subModel.NumActiveXs = _model.ModelDef.NumXs
+            If _model.Shift = 0 Then
+                ReDim _model.XIncludedInSub(_model.ModelType.NumXs)
+                _subModel.NumActiveXs = _model.ModelType.NumXs
 
                 If _fontSize <> 0 Then
                     ' Drop-one fits that skip the intercept term. Each stores the log likelihood
                     ' of the model without that term.
-                    For TermIndex = 1 + _model.ModelDef.Intercept To _model.ModelDef.NumTerms
+                    For TermIndex = 1 + _model.ModelType.Intercept To _model.ModelType.NumTerms
                         ProgressReporter.DoEvents2()
                         _secondarySubModel = CType(_subModel.Clone(), FENBEFEN.PRSubModelType)
-                        ReDim _secondarySubModel.IXD(_model.ModelDef.NumXs)
+                        ReDim _secondarySubModel.IXD(_model.ModelType.NumXs)
                         ColumnIndex = 0
-                        For ActiveIndex = 1 To _model.ModelDef.NumXs
+                        For ActiveIndex = 1 To _model.ModelType.NumXs
                             ' Keep every X not belonging to the dropped term. ColumnIndex counts
                             ' the survivors.
-                            If _model.ModelDef.df(ActiveIndex).Term <> TermIndex Then
+                            If _model.ModelType.df(ActiveIndex).Term <> TermIndex Then
                                 ColumnIndex = ColumnIndex + 1
                                 _secondarySubModel.IXD(ColumnIndex) = ActiveIndex
                             End If
@@ -35,23 +35,23 @@ Namespace Reporting
                         _secondarySubModel.NumActiveXs = ColumnIndex
                         ModelFitter.Fit(_model, _secondarySubModel, Rows, _panelForm)
 
-                        _model.ModelDef.Terms(TermIndex).LogLike = _secondarySubModel.LogLike
+                        _model.ModelType.Terms(TermIndex).LogLike = _secondarySubModel.LogLike
                     Next
                 End If
 
                 ' Fit the full model and stop if it or SetupColumns sets an error message.
                 ModelFitter.Fit(_model, _subModel, Rows, _panelForm)
-                If (Len(_model.ErrorMessage) > 0) Then
+                If (Len(_model.Model) > 0) Then
                     Exit Sub
                 End If
-                _model.FinalIterations = _subModel.Iterations
-                _model.FinalLogLike = _subModel.LogLike
+                _model.Iterations2 = _subModel.Iterations
+                _model.Lower = _subModel.LogLike
                 Call SetupColumns()
-                If (Len(_model.ErrorMessage) > 0) Then
+                If (Len(_model.Model) > 0) Then
                     Exit Sub
                 End If
-                ReDim _model.XIncludedInSub(_model.ModelDef.NumXs)
-                For ActiveIndex = 1 To _model.ModelDef.NumXs
+                ReDim _model.XIncludedInSub(_model.ModelType.NumXs)
+                For ActiveIndex = 1 To _model.ModelType.NumXs
                     _model.XIncludedInSub(ActiveIndex) = 1
                 Next
 
@@ -59,10 +59,10 @@ Namespace Reporting
                 'In FORTRAN there is no need to redim the ISUB vector.
                 '  Fortran has a feature not available in VB.Net, Dimensions with constants like:
                 '  Dim ISUB(0:S.NumTerms). The index of zero is available but is not in the array.
-                ReDim _model.XIncludedInSub(_model.ModelDef.NumTerms)
+                ReDim _model.XIncludedInSub(_model.ModelType.NumTerms)
                 ' Each step adds one term, so there can be no more steps than terms.
-                If (_model.MaxSteps > _model.ModelDef.NumTerms) Then
-                    _model.MaxSteps = _model.ModelDef.NumTerms
+                If (_model.Window > _model.ModelType.NumTerms) Then
+                    _model.Window = _model.ModelType.NumTerms
                 End If
 
                 ' Detail rows start with room for 100 entries and grow by 50 whenever an entry
@@ -71,16 +71,16 @@ Namespace Reporting
                 _decimalPlaces = 0
                 ReDim _detailRows(_classCount)
                 ' Summaries are indexed by step number.
-                ReDim _poissonSummaries(_model.MaxSteps + 1)
+                ReDim _poissonSummaries(_model.Window + 1)
 
                 _secondarySubModel = CType(_subModel.Clone(), FENBEFEN.PRSubModelType)
-                If (_model.ModelDef.Intercept <> 0) Then
+                If (_model.ModelType.Intercept <> 0) Then
                     _model.XIncludedInSub(1) = 1
                     _subModel.IXD(1) = 1
 
                     _poissonSummaries(1).NumTerms = 1
                     _poissonSummaries(1).NumXs = 1
-                    _poissonSummaries(1).LogLike = _model.NullLogLike
+                    _poissonSummaries(1).LogLike = _model.Variance
                 End If
 
                 ' Near the lowest double, so the first fitted candidate always becomes the best.
@@ -89,14 +89,14 @@ Namespace Reporting
                 _confidenceLevel = -1.7E+308
                 ' The step number also counts the terms in the model after that step and is stored
                 ' as NumTerms.
-                For _rowOffset = _model.ModelDef.Intercept + 1 To _model.MaxSteps
+                For _rowOffset = _model.ModelType.Intercept + 1 To _model.Window
                     _columnCount = 0
 
-                    Call LogLinearModelHelpers.CollectDfVariables(_model.ModelDef, _secondarySubModel.IXD, _model.XIncludedInSub, _endRow)
+                    Call LogLinearModelHelpers.CollectDfVariables(_model.ModelType, _secondarySubModel.IXD, _model.XIncludedInSub, _endRow)
                     _selectedIndex = 0
-                    For TermIndex = _model.ModelDef.Intercept + 1 To _model.ModelDef.NumTerms
+                    For TermIndex = _model.ModelType.Intercept + 1 To _model.ModelType.NumTerms
 
-                        If (LogLinearModelHelpers.IsTermReadyToAdd(TermIndex, _model.Hierarchy, _model.ModelDef, _model.XIncludedInSub) = 1) Then
+                        If (LogLinearModelHelpers.IsTermReadyToAdd(TermIndex, _model.PeriodNumber, _model.ModelType, _model.XIncludedInSub) = 1) Then
 
                             ' Candidate columns go after the _endRow columns of the terms already
                             ' included.
@@ -112,26 +112,26 @@ Namespace Reporting
                             End If
 
                             ColumnIndex = _endRow
-                            _selectedIndex = _model.ModelDef.Terms(TermIndex).NumDF
+                            _selectedIndex = _model.ModelType.Terms(TermIndex).NumDF
                             For _iterationLimit = 1 To _selectedIndex
                                 ColumnIndex = ColumnIndex + 1
-                                _secondarySubModel.IXD(ColumnIndex) = _model.ModelDef.Terms(TermIndex).df(_iterationLimit)
+                                _secondarySubModel.IXD(ColumnIndex) = _model.ModelType.Terms(TermIndex).df(_iterationLimit)
                             Next
                             _secondarySubModel.NumActiveXs = ColumnIndex
                             Call ModelFitter.Fit(_model, _secondarySubModel, Rows, _panelForm)
 
-                            If (_model.ModelDef.Intercept = 1) Then
+                            If (_model.ModelType.Intercept = 1) Then
                                 ' The intercept-only row is recorded once, on the first candidate
                                 ' fit, while no detail row exists yet.
                                 If (_decimalPlaces = 0) Then
                                     _decimalPlaces = 1
                                     _detailRows(_decimalPlaces).Action = 1
                                     _detailRows(_decimalPlaces).Varin = 1
-                                    _detailRows(_decimalPlaces).LogLike = _model.NullLogLike
+                                    _detailRows(_decimalPlaces).LogLike = _model.Variance
                                     _detailRows(_decimalPlaces).MX = 1
                                     _detailRows(_decimalPlaces).NumTerms = 1
 
-                                    _poissonSummaries(1).LogLike = _model.NullLogLike
+                                    _poissonSummaries(1).LogLike = _model.Variance
                                     _poissonSummaries(1).NumTerms = 1
                                     _poissonSummaries(1).NumXs = 1
                                 End If
@@ -178,21 +178,21 @@ Namespace Reporting
                     ' Swapping is only tried with SearchMethod 2 and once the model holds more
                     ' than the intercept plus one X. The passes repeat until one finds no
                     ' improving swap.
-                    If (_secondarySubModel.NumActiveXs > _model.ModelDef.Intercept + 1) And _model.SearchMethod = 2 Then
+                    If (_secondarySubModel.NumActiveXs > _model.ModelType.Intercept + 1) And _model.Shift = 2 Then
                         Do
                             _precisionDigits = 0
-                            For _gridLines = _model.ModelDef.Intercept + 1 To _model.ModelDef.NumTerms
-                                If (LogLinearModelHelpers.IsTermSplittable(_gridLines, _model.Hierarchy, _model.ModelDef, _model.XIncludedInSub) = 1) Then
+                            For _gridLines = _model.ModelType.Intercept + 1 To _model.ModelType.NumTerms
+                                If (LogLinearModelHelpers.IsTermSplittable(_gridLines, _model.PeriodNumber, _model.ModelType, _model.XIncludedInSub) = 1) Then
                                     ' A nonzero value marks that a replacement term was entered,
                                     ' so the dropped term stays out.
                                     _legendPosition = 0 ' Set this flag to indicate that a second X was not entered.
                                     _model.XIncludedInSub(_gridLines) = 0  'Just dropped the X
-                                    For _recordIndex = _model.ModelDef.Intercept + 1 To _model.ModelDef.NumTerms
-                                        If (LogLinearModelHelpers.IsTermReadyToAdd(_recordIndex, _model.Hierarchy, _model.ModelDef, _model.XIncludedInSub) = 1 And _recordIndex <> _gridLines) Then
+                                    For _recordIndex = _model.ModelType.Intercept + 1 To _model.ModelType.NumTerms
+                                        If (LogLinearModelHelpers.IsTermReadyToAdd(_recordIndex, _model.PeriodNumber, _model.ModelType, _model.XIncludedInSub) = 1 And _recordIndex <> _gridLines) Then
                                             _model.XIncludedInSub(_recordIndex) = 1
                                             ' The columns are rebuilt from the included terms, so
                                             ' _endRow is the active X count.
-                                            Call LogLinearModelHelpers.CollectDfVariables(_model.ModelDef, _secondarySubModel.IXD, _model.XIncludedInSub, _endRow)
+                                            Call LogLinearModelHelpers.CollectDfVariables(_model.ModelType, _secondarySubModel.IXD, _model.XIncludedInSub, _endRow)
                                             _secondarySubModel.NumActiveXs = _endRow
                                             Call ModelFitter.Fit(_model, _secondarySubModel, Rows, _panelForm)
 
@@ -248,17 +248,17 @@ Namespace Reporting
                 Call ModelFitter.Fit(_model, _secondarySubModel, Rows, _panelForm)
                 _subModel = CType(_secondarySubModel.Clone(), FENBEFEN.PRSubModelType)
 
-                _model.FinalIterations = _subModel.Iterations
-                _model.FinalLogLike = _subModel.LogLike
+                _model.Iterations2 = _subModel.Iterations
+                _model.Lower = _subModel.LogLike
                 ' The ratio is only computed when the full model beats the null one, which keeps
                 ' the divisor positive and nonzero.
-                If (_model.NullLogLike < _model.FullLogLike) Then
+                If (_model.Variance < _model.Sigma) Then
                     ' Share of the gap between null and full log likelihood that the best model
                     ' recovers. For example, null -500, full -400 and best -420 give
                     ' |(-420+500)/100| = 0.8.
-                    _model.ImprovementRatio = Math.Abs((_subModel.LLBest - _model.NullLogLike) / Math.Abs(_model.FullLogLike - _model.NullLogLike))
+                    _model.Maximum = Math.Abs((_subModel.LLBest - _model.Variance) / Math.Abs(_model.Sigma - _model.Variance))
                 Else
-                    _model.ImprovementRatio = 0
+                    _model.Maximum = 0
                 End If
 
             End If
