@@ -168,6 +168,10 @@ Module ClusterModel
         Dim Slot20 As Object
         Dim Slot21 As Object
         Dim Slot22 As Object
+        ''' <summary>The rate summary of a column, as SummaryStatistics computes it.</summary>
+        Dim Count, Missing, Sum, TotalExposure, TotalEvents, OverallRate As Double
+        Dim Mean, MeanLower, MeanUpper, Median, MedianLower, MedianUpper As Double
+        Dim StdDev, StdError, CoefVariation, CoefDispersion, CoefError, Minimum, Maximum, NormalityProb As Double
     End Structure
 
     Public Structure Block
