@@ -236,12 +236,12 @@ Namespace Reporting
                 'Find the maximum value of the trace.
                 MaxY = 0
                 For J = 1 To Density.NumDensities
-                    If DensityArr(NumRow, J).Y > MaxY Then MaxY = DensityArr(NumRow, J).Y
+                    If DensityArr(NumRow, J).Density > MaxY Then MaxY = DensityArr(NumRow, J).Density
                 Next J
                 'Divide all trace values by the maximum value to normalize this trace.
                 If MaxY > 0 Then
                     For J = 1 To Density.NumDensities
-                        DensityArr(NumRow, J).Y = DensityArr(NumRow, J).Y / MaxY
+                        DensityArr(NumRow, J).Density = DensityArr(NumRow, J).Density / MaxY
                     Next J
                 End If
             Next NumRow

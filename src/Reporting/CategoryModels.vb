@@ -203,8 +203,10 @@ Partial Module CategoryModels
         Dim nDecimals As Integer
     End Structure
 
+    ''' <summary>One point of a density trace: the X value and the density there.</summary>
     <Serializable()> Structure DensityPoint
-        Dim Y As Double
+        Dim Density As Double
+        Dim XValue As Double
     End Structure
 
     <Serializable()> Structure DesignInputType
@@ -343,7 +345,9 @@ Partial Module CategoryModels
     End Structure
 
     <Serializable()> Structure LsLabelType
+        Dim Alpha As Double
         Dim Label As String
+        Dim Mean As Double
     End Structure
 
     <Serializable()> Structure LSMeanType : Implements ICloneable
@@ -520,6 +524,7 @@ Partial Module CategoryModels
         Dim NumVars As Integer
         Dim Term As Integer
         Dim [Type] As Integer
+        Dim V As MLVarCountType
         Dim VarId() As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
@@ -539,6 +544,12 @@ Partial Module CategoryModels
         End Function
     End Structure
 
+    ''' <summary>How many class (categorical) and continuous variables a model term or column holds.</summary>
+    <Serializable()> Structure MLVarCountType
+        Dim NumClassVars As Integer
+        Dim NumContinuousVars As Integer
+    End Structure
+
     <Serializable()> Structure MLTermType : Implements ICloneable
         Dim Active As Integer
         Dim df() As Integer
@@ -549,10 +560,13 @@ Partial Module CategoryModels
         Dim NumSubTerms As Integer
         Dim NumVars As Integer
         Dim Order As Integer
+        Dim R2 As Double
         Dim SubTerms() As Integer
         Dim Terms() As Double
+        Dim Test0 As LinTestType
         Dim TestInfo As TermTestInfoType
         Dim [Type] As Integer
+        Dim V As MLVarCountType
         Dim VarId() As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone

@@ -551,17 +551,17 @@ Friend NotInheritable Class LayoutBuilder4
 			' ratios.
 			Select Case Stats.OddsRatioCIMethod
 				Case 0
-					cellValues(2) = ValueFormatter.FormatValue(Stats.OddsRatio1.Value, ValueFormat)
-					cellValues(3) = ValueFormatter.FormatValue(Stats.OddsRatio1.Lower, ValueFormat)
-					cellValues(4) = ValueFormatter.FormatValue(Stats.OddsRatio1.Upper, ValueFormat)
+					cellValues(2) = ValueFormatter.FormatValue(Stats.OddsRatioLimits1.Value, ValueFormat)
+					cellValues(3) = ValueFormatter.FormatValue(Stats.OddsRatioLimits1.Lower, ValueFormat)
+					cellValues(4) = ValueFormatter.FormatValue(Stats.OddsRatioLimits1.Upper, ValueFormat)
 				Case 1
-					cellValues(2) = ValueFormatter.FormatValue(Stats.OddsRatio2.Value, ValueFormat)
-					cellValues(3) = ValueFormatter.FormatValue(Stats.OddsRatio2.Lower, ValueFormat)
-					cellValues(4) = ValueFormatter.FormatValue(Stats.OddsRatio2.Upper, ValueFormat)
+					cellValues(2) = ValueFormatter.FormatValue(Stats.OddsRatioLimits2.Value, ValueFormat)
+					cellValues(3) = ValueFormatter.FormatValue(Stats.OddsRatioLimits2.Lower, ValueFormat)
+					cellValues(4) = ValueFormatter.FormatValue(Stats.OddsRatioLimits2.Upper, ValueFormat)
 				Case Else
-					cellValues(2) = ValueFormatter.FormatValue(Stats.OddsRatio3.Value, ValueFormat)
-					cellValues(3) = ValueFormatter.FormatValue(Stats.OddsRatio3.Lower, ValueFormat)
-					cellValues(4) = ValueFormatter.FormatValue(Stats.OddsRatio3.Upper, ValueFormat)
+					cellValues(2) = ValueFormatter.FormatValue(Stats.OddsRatioLimits3.Value, ValueFormat)
+					cellValues(3) = ValueFormatter.FormatValue(Stats.OddsRatioLimits3.Lower, ValueFormat)
+					cellValues(4) = ValueFormatter.FormatValue(Stats.OddsRatioLimits3.Upper, ValueFormat)
 			End Select
 			' This must stay in step with the Select above: the formula column is filled only for
 			' method 0.
