@@ -134,7 +134,7 @@ Friend NotInheritable Class LinkageRunner
 
         ' Section -3 is written before the document reset and the numbered sections.
         Resp = -3
-        LevelNames.WriteSection(Resp, SpecModel, Graph, GraphRulers, Labels, Panel)
+        ModelDataLoader.WriteSection(Resp, SpecModel, Graph, GraphRulers, Labels, Panel)
 
         ReportPrinter.ResetDocument(Graph)
 
@@ -146,17 +146,17 @@ Friend NotInheritable Class LinkageRunner
         Do
             Expr = StringTable.GetString(1131769) & Iter
             NoteWriter.AppendText(Panel.RichTextBox_Notes, Expr)
-            LevelNames.WriteSection(Iter, SpecModel, Graph, GraphRulers, Labels, Panel)
+            ModelDataLoader.WriteSection(Iter, SpecModel, Graph, GraphRulers, Labels, Panel)
 
             If SpecModel.MessageFlag = 1 And Iter >= 5 Then
                 Resp = -5
-                LevelNames.WriteSection(Resp, SpecModel, Graph, GraphRulers, Labels, Panel)
+                ModelDataLoader.WriteSection(Resp, SpecModel, Graph, GraphRulers, Labels, Panel)
                 Exit Do
             End If
 
             If (SpecModel.Sect(0).Likelihood = -1.0E+20) And Iter >= 4 Then
                 Resp = -6
-                LevelNames.WriteSection(Resp, SpecModel, Graph, GraphRulers, Labels, Panel)
+                ModelDataLoader.WriteSection(Resp, SpecModel, Graph, GraphRulers, Labels, Panel)
                 Exit Do
             End If
 
