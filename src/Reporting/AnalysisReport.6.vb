@@ -77,8 +77,8 @@ Partial Friend NotInheritable Class AnalysisReport
         For RowCount = 1 To Parameters2.CutPointCount
             If Tier = 0 Then WriteOutputHeaders()
             Tier = 1
-            Optimizer.TruePositives = Parameters2.Counts(1, ColumnWidth, RowCount)
-            Optimizer.TrueNegatives = Parameters2.Counts(0, ColumnWidth, RowCount)
+            Optimizer.TruePositives = Parameters2.CutoffCounts(1, ColumnWidth, RowCount)
+            Optimizer.TrueNegatives = Parameters2.CutoffCounts(0, ColumnWidth, RowCount)
             Optimizer.FalseNegatives = Parameters2.Weights(ColumnWidth) - Optimizer.TruePositives
             ' Weights(0) is taken as the total and Weights(ColumnWidth) as this group. With 100,
             ' 30, TP 25 and TN 60, FN is 5 and FP is 10.

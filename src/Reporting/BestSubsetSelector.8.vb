@@ -79,8 +79,8 @@ Partial Friend NotInheritable Class BestSubsetSelector
 			End If
 			
 			Phase = 1
-			Cell.TruePositives = Data.Counts(1, CategoryIndex, ColumnCount)
-			Cell.FalsePositives = Data.Counts(0, CategoryIndex, ColumnCount)
+			Cell.TruePositives = Data.CutoffCounts(1, CategoryIndex, ColumnCount)
+			Cell.FalsePositives = Data.CutoffCounts(0, CategoryIndex, ColumnCount)
 			Cell.FalseNegatives = Data.Weights(CategoryIndex) - Cell.TruePositives
 			' Weights(0) is the total, so true negatives are whatever remains after the other
 			' three counts.

@@ -450,16 +450,16 @@ Partial Module ButtonMetrics
             ReDim excluded(0)
 
             ' Special directives for [Symbol ]xxx, xxx[ Symbol]
-            If Left(text, 1) = StringTable.GetString(76846) Then
+            If Strings.Left(text, 1) = StringTable.GetString(76846) Then
                 ' A leading or trailing field separator is stripped before splitting and restored
                 ' at the end, so it never becomes part of a term or group.
-                text = Right( _
+                text = Strings.Right( _
                     text, text.Length - 1)
                 hasLeadingMarker = True
             End If
 
-            If Right(text, 1) = StringTable.GetString(76846) Then
-                text = Left( _
+            If Strings.Right(text, 1) = StringTable.GetString(76846) Then
+                text = Strings.Left( _
                     text, text.Length - 1)
                 hasTrailingMarker = True
             End If

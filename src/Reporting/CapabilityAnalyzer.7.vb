@@ -10,15 +10,15 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 		With _panel
 			NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(809633))
 		End With
-		If ProcessData.ShowHistogram
+		If _chartParams.ShowHistogram
 			Iteration = 2
-			Select Case ProcessData.CalcRows.NumSegments
+			Select Case _chartParams.CalcRows.NumSegments
 				Case 0, 1
 					' Slot 0 is never filled. The array is sized for the most values possible,
 					' then trimmed to the count actually copied.
-					ReDim arrange(ProcessData.NumVars * ProcessData.obscount)
+					ReDim arrange(_chartParams.NumVars * _chartParams.obscount)
 					acount = 0
-					For TableColumns = 1 To ProcessData.obscount
+					For TableColumns = 1 To _chartParams.obscount
 						' Only subgroups with a positive segment go into the whole-set histogram.
 						If XBars(TableColumns).Segment > 0 Then
 							For ColumnNumber = 1 To XBars(TableColumns).NumRawData
@@ -32,18 +32,18 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 					ReDim Preserve arrange(acount)
 					Call PlotRenderer.CreateHistogram("", ColumnSpecs(20).Data(0), ColumnSpecs(21).Data(0), ColumnSpecs(20).Book, Breaks(Iteration), RowLabels, acount, arrange, StringTable.GetString(39112), StringTable.GetString(199037), _panel)
 				Case Else
-					For Columns = 1 To ProcessData.CalcRows.NumSegments
-						ReDim segdata(ProcessData.NumVars * ProcessData.obscount)
-						If ProcessData.InputType = 1 Then
-							Name = StringTable.GetString(920663) & Footer & StringTable.GetString(50054) & ProcessData.CalcRows.rFirst(Columns) & StringTable.GetString(920361) & ProcessData.CalcRows.RLast(Columns) & Label
-						ElseIf ProcessData.StageType = 1 Then
+					For Columns = 1 To _chartParams.CalcRows.NumSegments
+						ReDim segdata(_chartParams.NumVars * _chartParams.obscount)
+						If _chartParams.InputType = 1 Then
+							Name = StringTable.GetString(920663) & Footer & StringTable.GetString(50054) & _chartParams.CalcRows.rFirst(Columns) & StringTable.GetString(920361) & _chartParams.CalcRows.RLast(Columns) & Label
+						ElseIf _chartParams.StageType = 1 Then
 							Name = Label & StringTable.GetString(920774) & Columns
 						Else
 							Name = Label
 						End If
 
 						iy = 0
-						For TableColumns = 1 To ProcessData.obscount
+						For TableColumns = 1 To _chartParams.obscount
 							' An exact match, so subgroups with a zero or negative segment appear
 							' in no segment histogram.
 							If XBars(TableColumns).Segment = Columns Then
@@ -69,7 +69,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 		End With
 
 		Lengths(1) = 1
-		For FirstIndex = 1 To ProcessData.obscount
+		For FirstIndex = 1 To _chartParams.obscount
 			' Every 1000 rows the UI is pumped and a progress note is written, so long runs stay
 			' responsive.
 			If (FirstIndex Mod 1000) = 0 Then
@@ -81,7 +81,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 			CellWriter.ConvertValue(XBars(FirstIndex).xbar, 1, 1, XBars(FirstIndex).Row, Lengths, CellGrid)
 			' The second column holds the range when RangeChart is 0, otherwise the standard
 			' deviation.
-			If ProcessData.RangeChart = 0 Then
+			If _chartParams.RangeChart = 0 Then
 				CellWriter.ConvertValue(XBars(FirstIndex).Range, 2, 1, XBars(FirstIndex).Row, Lengths, CellGrid)
 			Else
 				CellWriter.ConvertValue(XBars(FirstIndex).SD, 2, 1, XBars(FirstIndex).Row, Lengths, CellGrid)
@@ -90,19 +90,19 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 	End Sub
 
 	Private Sub SetReportTitles
-		ParagraphFormat.PageTitle.Title = Headers(1)
-		ParagraphFormat.PageTitle.Line1a = Headers(19)
-		ParagraphFormat.PageTitle.Line1b = Summary
-		If ProcessData.ReportSubTitle > "" Then
-			ParagraphFormat.PageTitle.Line2a = Headers(122)
-			ParagraphFormat.PageTitle.Line2b = ProcessData.ReportSubTitle
+		HeightKind.PageTitle.Title = Headers(1)
+		HeightKind.PageTitle.Line1a = Headers(19)
+		HeightKind.PageTitle.Line1b = Summary
+		If _chartParams.ReportSubTitle > "" Then
+			HeightKind.PageTitle.Line2a = Headers(122)
+			HeightKind.PageTitle.Line2b = _chartParams.ReportSubTitle
 		End If
-		ParagraphFormat.PageTitle.Line3a = ""
-		ParagraphFormat.PageTitle.Line3b = ""
+		HeightKind.PageTitle.Line3a = ""
+		HeightKind.PageTitle.Line3b = ""
 	End Sub
 
 	Private Sub ComputeControlLimits
-		If (ProcessData.PrimaryFlag + ProcessData.SecondaryFlag) = 0 Then Exit Sub
+		If (_chartParams.PrimaryFlag + _chartParams.SecondaryFlag) = 0 Then Exit Sub
 
 		' The two bound pairs start at opposite ends of the Double range: one pair for the X-bar
 		' lines and one for the range or SD lines.
@@ -110,7 +110,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 		Wavelength = - Amplitude
 		Efficiency = -1.7E+308
 		[Error] = - Efficiency
-		For TableColumns = 1 To ProcessData.obscount
+		For TableColumns = 1 To _chartParams.obscount
 			If (TableColumns Mod 1000) = 0 Then
 				Call ProgressReporter.DoEvents2()
 				With _panel
@@ -125,23 +125,23 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 				' Sigma divided by root n. For example, sigma 2 and n 4 give 1, so a multiplier of
 				' 3 puts the limits at mean ± 3.
 				Deviation = _decimals(Columns, Cells) / Math.Sqrt(XBars(TableColumns).Count)
-				If ProcessData.FixedMeanInt = 0 Then
-					ProcessData.Mean(Columns) = Transfer(Columns, 1)
+				If _chartParams.FixedMeanInt = 0 Then
+					_chartParams.Mean(Columns) = Transfer(Columns, 1)
 				Else
-					ProcessData.Mean(Columns) = Transfer(Columns, 0)
+					_chartParams.Mean(Columns) = Transfer(Columns, 0)
 				End If
-				If ProcessData.PrimaryFlag = 1 Then
-					Conductivity = ProcessData.PrimaryMult * Deviation
-					XBars(TableColumns).XPriLimits.Upper = ProcessData.Mean(Columns) + Conductivity
-					XBars(TableColumns).XPriLimits.Lower = ProcessData.Mean(Columns) - Conductivity
+				If _chartParams.PrimaryFlag = 1 Then
+					Conductivity = _chartParams.PrimaryMult * Deviation
+					XBars(TableColumns).XPriLimits.Upper = _chartParams.Mean(Columns) + Conductivity
+					XBars(TableColumns).XPriLimits.Lower = _chartParams.Mean(Columns) - Conductivity
 					'Graph limit lines.
 					MathHelper.ClampValue(XBars(TableColumns).XPriLimits.Upper, Wavelength, Amplitude)
 					MathHelper.ClampValue(XBars(TableColumns).XPriLimits.Lower, Wavelength, Amplitude)
 				End If
-				If ProcessData.SecondaryFlag = 1 Then
-					Conductivity = ProcessData.SecondaryMult * Deviation
-					XBars(TableColumns).XSecLimits.Upper = ProcessData.Mean(Columns) + Conductivity
-					XBars(TableColumns).XSecLimits.Lower = ProcessData.Mean(Columns) - Conductivity
+				If _chartParams.SecondaryFlag = 1 Then
+					Conductivity = _chartParams.SecondaryMult * Deviation
+					XBars(TableColumns).XSecLimits.Upper = _chartParams.Mean(Columns) + Conductivity
+					XBars(TableColumns).XSecLimits.Lower = _chartParams.Mean(Columns) - Conductivity
 					'Graph limit lines.
 					MathHelper.ClampValue(XBars(TableColumns).XSecLimits.Upper, Wavelength, Amplitude)
 					MathHelper.ClampValue(XBars(TableColumns).XSecLimits.Lower, Wavelength, Amplitude)
@@ -149,46 +149,46 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 
 				' The X-bar limits are already set at this point. Mean is now reused for the range
 				' or SD centre line.
-				If ProcessData.RangeChart = 0 Then
-					ProcessData.Mean(Columns) = Matrix(Columns, Cells)
+				If _chartParams.RangeChart = 0 Then
+					_chartParams.Mean(Columns) = Matrix(Columns, Cells)
 					' A full-size subgroup uses the stored factor. Any other size has its factor
 					' computed from Count.
-					If XBars(TableColumns).Count = ProcessData.MaxCount Then
-						Damping = ProcessData.d3mc
+					If XBars(TableColumns).Count = _chartParams.MaxCount Then
+						Damping = _chartParams.d3mc
 					Else
 						Damping = NormalDistribution.SigmaFactor(XBars(TableColumns).Count, Forces)
 					End If
 					Deviation = Damping * _decimals(Columns, Cells)
 				Else
-					If XBars(TableColumns).Count = ProcessData.MaxCount Then
-						Spacing = ProcessData.f1mc
+					If XBars(TableColumns).Count = _chartParams.MaxCount Then
+						Spacing = _chartParams.f1mc
 					Else
 						YieldStress = NormalDistribution.CorrectionFactor(XBars(TableColumns).Count)
 						Spacing = NormalDistribution.RangeSigmaFactor(XBars(TableColumns).Count, YieldStress)
 					End If
-					ProcessData.Mean(Columns) = InfluenceLine(Columns, Cells)
+					_chartParams.Mean(Columns) = InfluenceLine(Columns, Cells)
 					Deviation = Spacing * _decimals(Columns, Cells)
 				End If
-				If ProcessData.PrimaryFlag = 1 Then
-					Conductivity = ProcessData.PrimaryMult * Deviation
-					XBars(TableColumns).Rprilimits.Upper = ProcessData.Mean(Columns) + Conductivity
+				If _chartParams.PrimaryFlag = 1 Then
+					Conductivity = _chartParams.PrimaryMult * Deviation
+					XBars(TableColumns).Rprilimits.Upper = _chartParams.Mean(Columns) + Conductivity
 					' A range or SD cannot be negative, so the lower limit is floored at 0 before
 					' it is passed to ClampValue.
-					If ProcessData.Mean(Columns) - Conductivity < 0 Then 'Effectively zero.
+					If _chartParams.Mean(Columns) - Conductivity < 0 Then 'Effectively zero.
 						XBars(TableColumns).Rprilimits.Lower = 0
 					Else
-						XBars(TableColumns).Rprilimits.Lower = ProcessData.Mean(Columns) - Conductivity
+						XBars(TableColumns).Rprilimits.Lower = _chartParams.Mean(Columns) - Conductivity
 					End If
 					MathHelper.ClampValue(XBars(TableColumns).Rprilimits.Upper, [Error], Efficiency)
 					MathHelper.ClampValue(XBars(TableColumns).Rprilimits.Lower, [Error], Efficiency)
 				End If
-				If ProcessData.SecondaryFlag = 1 Then
-					Conductivity = ProcessData.SecondaryMult * Deviation
-					XBars(TableColumns).RSecLimits.Upper = ProcessData.Mean(Columns) + Conductivity
-					If ProcessData.Mean(Columns) - Conductivity < 0 Then 'Effectively zero.
+				If _chartParams.SecondaryFlag = 1 Then
+					Conductivity = _chartParams.SecondaryMult * Deviation
+					XBars(TableColumns).RSecLimits.Upper = _chartParams.Mean(Columns) + Conductivity
+					If _chartParams.Mean(Columns) - Conductivity < 0 Then 'Effectively zero.
 						XBars(TableColumns).RSecLimits.Lower = 0
 					Else
-						XBars(TableColumns).RSecLimits.Lower = ProcessData.Mean(Columns) - Conductivity
+						XBars(TableColumns).RSecLimits.Lower = _chartParams.Mean(Columns) - Conductivity
 					End If
 					MathHelper.ClampValue(XBars(TableColumns).RSecLimits.Upper, [Error], Efficiency)
 					MathHelper.ClampValue(XBars(TableColumns).RSecLimits.Lower, [Error], Efficiency)

@@ -196,7 +196,6 @@ Partial Friend NotInheritable Class CapabilityCalculator
 	Private Volume(,) As Double
 	Private Drift As Double
 	Private Plots() As ScatterPlots.ScatterPlotType
-	Private Format As String
 	Private PlotBuilder As ReportTypes.ScatPlotMakeType
 	Private Area As Double
 	Private Coefs() As Double

@@ -484,9 +484,9 @@ Partial Module ChartTypes
         Dim xewmamax As Double
         Dim xewmamin As Double
         Dim XSigma() As Double
-        Dim zlower() As Double
-        Dim ztarget() As Double
-        Dim zupper() As Double
+        Dim zlower() As Object
+        Dim ztarget() As Object
+        Dim zupper() As Object
     End Structure
 
     <Serializable()> Structure RowRangeType

@@ -146,6 +146,8 @@ Partial Module FitModels
         Dim GVarName As String
         Dim GVarP As Integer
         Dim Id As Integer
+        Dim iP1 As Integer
+        Dim iP2 As Integer
         Dim Iter() As FitIterType
         Dim Iteration As Integer
         Dim Jacobian() As Double
@@ -166,7 +168,9 @@ Partial Module FitModels
         Dim MCXX(,) As Double
         Dim MCXXC(,) As Double
         Dim Mdl As String
+        Dim MdlHP As String
         Dim MeanSS As Double
+        Dim ModelNo As Integer
         Dim ModelSS As Double
         Dim Mt As MatrixPrinter.MatPrintType
         Dim N As Integer
@@ -184,6 +188,7 @@ Partial Module FitModels
         Dim Percentile() As Double
         Dim PrecDbl As Double
         Dim PredVal() As Double
+        Dim R2 As Double
         Dim ReportType As Integer
         Dim ResidRaw() As Double
         Dim ResidSng As Double
@@ -230,6 +235,7 @@ Partial Module FitModels
         Dim StoreResid As Integer
         Dim StoreUCL As Integer
         Dim StoreYhat As Integer
+        Dim SWilkProb As Double
         Dim T As FitWaveType
         Dim T0() As Double
         Dim TermName() As String

@@ -124,8 +124,8 @@ Partial Friend NotInheritable Class ReportBuilder12
 
             With _resultRecord
 
-                .TruePositive = _dataSet.Counts(1, _rowIndex, _currentIndex)
-                .FalsePositive = _dataSet.Counts(0, _rowIndex, _currentIndex)
+                .TruePositive = _dataSet.CutoffCounts(1, _rowIndex, _currentIndex)
+                .FalsePositive = _dataSet.CutoffCounts(0, _rowIndex, _currentIndex)
                 .FalseNegative = _dataSet.Weights(_rowIndex) - .TruePositive
                 ' Weights(0) is treated as the grand total, so the four cells always add up to it.
                 .TrueNegative = _dataSet.Weights(0) - .TruePositive - .FalsePositive - .FalseNegative
