@@ -23,7 +23,7 @@ Partial Friend NotInheritable Class AnalysisReport
         ReportPrinter.ApplyFormatting(HeTestKind, 0, 0)
         ReportPrinter.WriteCells(StringTable.GetString(713617), 0, ReportState.ReportData.Vars(ReportState.TargetVarIndex).VarName, 0, StringTable.GetString(898254), 0, ReportState.Summary.Total, 0, HeTestKind)
         ' The label comes from the first category's RefIndex, not from its position.
-        Dim AM As String = _rowLabels(ReportState.ReportData.Categories(0).RefIndex)
+        Dim AM As String = _rowLabels(ReportState.ReportData.Cat(0).RefIndex)
         ReportPrinter.WriteCells(StringTable.GetString(79619), 0, AM, 0, StringTable.GetString(867857), 0, ReportState.Summary.Used, 0, HeTestKind)
         ReportPrinter.WriteCells(StringTable.GetString(1111121), 0, ReportState.GroupCount, 0, StringTable.GetString(1111158), 0, ReportState.Summary.Validation, 0, HeTestKind)
         ' The first secondary factor appears only when interactions exist. Otherwise a fixed text

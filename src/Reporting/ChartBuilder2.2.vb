@@ -17,7 +17,7 @@ Partial Friend NotInheritable Class ChartBuilder2
         ReDim Payloads(6)
         FitArrayHelper.InitializePlots(1, ScatterPlots)
 
-        Cursor.Current = Cursors.WaitCursor
+        System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
         'Default SKIP variables to FALSE
         ReportSettings.RulerCounter = 0
@@ -624,10 +624,10 @@ Partial Friend NotInheritable Class ChartBuilder2
 ' case.
 FinishRun1:
         ReportPrinter.RefreshPageDisplay(True)
-        Cursor.Current = Cursors.Default
+        System.Windows.Forms.Cursor.Current = Cursors.Default
         Exit Sub
 ErrorHandler1:
-        Cursor.Current = Cursors.Default
+        System.Windows.Forms.Cursor.Current = Cursors.Default
         ' Resume clears the error state and continues at FinishRun1, which refreshes whatever
         ' pages were produced.
         StringSplitter.ShowFatalError()
@@ -635,7 +635,7 @@ ErrorHandler1:
 
 ' This exit does not refresh the page display.
 EH_Label1:
-        Cursor.Current = Cursors.Default
+        System.Windows.Forms.Cursor.Current = Cursors.Default
         'General type of error, just display them.
         MsgBox(ErrorMessage, MsgBoxStyle.OkOnly)
     End Sub

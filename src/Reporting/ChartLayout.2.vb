@@ -17,7 +17,7 @@ Partial Friend NotInheritable Class ChartLayout
 
         '**** Output section.
         EigenSolver.InitializeData(CellInfo)
-        Cursor.Current = Cursors.WaitCursor
+        System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
         ReportSettings.RulerCounter = 0 '**** log(2) = 0.0, log(A) = 1.0 and log(10) = 2.0
         On Error GoTo PROC_ERR
@@ -220,11 +220,11 @@ Partial Friend NotInheritable Class ChartLayout
 
 PROC_EXIT:
         If Buckets = 0 Then ReportPrinter.RefreshPageDisplay(True)
-        Cursor.Current = Cursors.Default
+        System.Windows.Forms.Cursor.Current = Cursors.Default
         Exit Sub
 
 PROC_ERR:
-        Cursor.Current = Cursors.Default
+        System.Windows.Forms.Cursor.Current = Cursors.Default
         StringSplitter.ShowFatalError()
         ' Resume clears the error state before PROC_EXIT restores the page display for any
         ' unexpected failure.
@@ -233,7 +233,7 @@ PROC_ERR:
 ' This path shows the message and leaves without passing PROC_EXIT, so RefreshPageDisplay is not
 ' called after an input error.
 CUSTOM_ERR:
-        Cursor.Current = Cursors.Default
+        System.Windows.Forms.Cursor.Current = Cursors.Default
         MsgBox(_errorMessage)
     End Sub
 
