@@ -52,13 +52,13 @@ Public NotInheritable Class BoxPlotFrm
         If Temp.XYData IsNot Nothing Then
             input = CType(Temp.Clone, BoxPlotRendering.BoxPlotInStructure)
         ElseIf BoxPlot.XYData IsNot Nothing Then
-            input.PlotSettings = CType(BoxPlot.SPL.Clone, ScatterPlots.SpInParmsType)
+            input.SPL = CType(BoxPlot.SPL.Clone, ScatterPlots.SpInParmsType)
             input.XYData = CType(BoxPlot.XYData.Clone, ScatterPlots.PlotArrayType())
         Else
             Exit Sub
         End If
         input.InString = inString
-        input.PlotSettings.MetaFileName = fileName
+        input.SPL.MetaFileName = fileName
         Dim plot As BoxPlotRendering.BoxPlotStructure
         plot.PreparePlot(Formtype, ProcDataInputType, inString)
         BoxPlotRendering.DrawBoxPlot(input, plot, New System.ComponentModel.BackgroundWorker)

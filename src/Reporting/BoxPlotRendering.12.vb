@@ -10,6 +10,7 @@ Partial Module BoxPlotRendering
       Dim OutLine As LineType
       Dim PercentWidth As Integer
       Dim Seg() As PTileSegmentStructure
+      Dim ShowPercentilePlot As Integer
       Sub SetDefaults(ByVal d As _ObjectFormatSource)
          Version = 0
          ' This sets the array bound below, so it must match the number of InitSeg calls after

@@ -45,9 +45,9 @@ Partial Module BoxPlotRendering
                         Case _FormType.ErrorBarFrm2
                             Call DrawErrorBarLegend(m, l.Formtype, l.BD.NumGrp2s, l.ErrBar, l.BD.Grp2Name, l.Legend, mm)
                         Case _FormType.HistogramFrm1
-                            Call DrawGroupLegend(m, l.Formtype, l.Box.NumSections, l.BD.NumGrp1s, l.HP.Histo.FillG, l.HP.Histo.FillG, l.BD.Grp1Name, l.Legend, mm)
+                            Call DrawGroupLegend(m, l.Formtype, l.Box.NumSections, l.BD.NumGrp1s, l.HP.Histo.Fill, l.HP.Histo.Fill, l.BD.Grp1Name, l.Legend, mm)
                         Case _FormType.HistogramFrm2
-                            Call DrawGroupLegend(m, l.Formtype, l.Box.NumSections, l.BD.NumGrp2s, l.HP.Histo.FillG, l.HP.Histo.FillG, l.BD.Grp2Name, l.Legend, mm)
+                            Call DrawGroupLegend(m, l.Formtype, l.Box.NumSections, l.BD.NumGrp2s, l.HP.Histo.Fill, l.HP.Histo.Fill, l.BD.Grp2Name, l.Legend, mm)
                         Case _FormType.PercentileFrm1
                             Call DrawGroupLegend(m, l.Formtype, l.Box.NumSections, l.BD.NumGrp1s, l.PTile.Seg(1).FillGroups, l.PTile.Seg(1).FillGroups, l.BD.Grp1Name, l.Legend, mm)
                             Call DrawPercentileLegend(m, l, mm)
