@@ -123,7 +123,7 @@ Public Function PassesRowFilter(ByVal R As Integer) As Boolean
 		Case ImportModels.FileSelection.All
 			PassesRowFilter = TRUE
 		Case ImportModels.FileSelection.Selected
-			If AppContext.ActiveDocument.GetForm().DocumentState.SelectedOnly Then
+			If AppContext.ActiveDocument.GetForm().DocumentState.Active Then
 				PassesRowFilter = IsRowAllowed(R)
 			Else
 				PassesRowFilter = TRUE
