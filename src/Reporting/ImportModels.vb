@@ -7,17 +7,19 @@ Namespace Reporting
 Partial Friend NotInheritable Class ImportModels
 
     ''' <summary>
-    ''' The column properties CellWriter reads and writes for a variable.
+    ''' The column properties CellWriter reads and writes for a variable; each value is the
+    ''' property's row on the variable sheet (names in row 0 and notes in row 7, as the undo
+    ''' actions save them; value labels in row 4, as the import reads them).
     ''' </summary>
     Public Enum ChartColumnCodes
         Name = 0
         Label3 = 1
-        FormatDefinition = 2
-        Labels = 3
-        Type2 = 4
-        Notes = 5
-        ConfigKey = 6
-        Filter = 7
+        Type2 = 2
+        FormatDefinition = 3
+        Labels = 4
+        ConfigKey = 5
+        Filter = 6
+        Notes = 7
         AdvancedFilter = 8
         SaveTempFilter = 9
     End Enum

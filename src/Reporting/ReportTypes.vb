@@ -849,7 +849,7 @@ Partial Module ReportTypes
     ''' A decimals setting such as "3" gives the format "0.000", and 0 or less gives "0". Text that
     ''' is not a number is taken to be a format already.
     ''' </summary>
-    Private Function NumberFormatFor(ByVal setting As String) As String
+    Friend Function NumberFormatFor(ByVal setting As String) As String
         If Not IsNumeric(setting) Then Return setting
         Dim decimals As Integer = CInt(setting)
         If decimals <= 0 Then Return "0"

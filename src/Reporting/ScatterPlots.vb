@@ -816,7 +816,7 @@ Partial Module ScatterPlots
     End Structure
 
     <Serializable()> Structure LinePlotLineDataType
-        Dim Groups() As PoissonModels.WeibullGroupType
+        Dim Groups() As LinePlotDataType
         Dim NumGroups As Integer
     End Structure
 

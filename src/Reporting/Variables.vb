@@ -105,4 +105,37 @@ Partial Friend NotInheritable Class Variables
     End Structure
 
 End Class
+
+''' <summary>
+''' What a restore-range action puts back: the data block (FirstColumn, ColumnCount, RowCount and
+''' the height before, OriginalRowCount), and how the restored columns are named and noted. The
+''' columns come from SourceColumns(1 To SourceCount), each repeated ItemCount times in Order from
+''' StartColumn; a Grid kind splits them by the values ByValues(by, item) of ByColumns(1 To ByCount).
+''' ExtraColumns(1 To ExtraCount) are copied from ExtraStartColumn. Named through no container, as
+''' RestoreRangeUndoAction names it.
+''' </summary>
+<Serializable()> Friend Structure RestoreRangeOptions
+    Dim ByColumns() As Integer
+    Dim ByCount As Integer
+    Dim ByValues(,) As String
+    Dim CodeLengths() As Integer
+    Dim ColumnCount As Integer
+    Dim ExtraColumns() As Integer
+    Dim ExtraCount As Integer
+    Dim ExtraStartColumn As Integer
+    Dim FirstColumn As Integer
+    Dim ItemCount As Integer
+    Dim Kind As ImportModels.DataKind
+    Dim Order As ImportModels.Sequence
+    Dim OriginalRowCount As Integer
+    Dim RequiredColumnCount As Integer
+    Dim RowCount As Integer
+    Dim ShowCodeLengths As Boolean
+    Dim SourceColumns() As Integer
+    Dim SourceCount As Integer
+    Dim StartColumn As Integer
+    Dim WriteNames As Boolean
+    Dim WriteNotes As Boolean
+End Structure
+
 End Namespace

@@ -1,0 +1,212 @@
+Namespace Reporting
+''' <summary>
+''' The text table of a procedure: its titles, headings, labels and messages, read by number from
+''' the program's unshipped text. Each entry reads as a placeholder naming the procedure and the
+''' entry, such as ['12:48'], in the manner of StringTable.
+''' </summary>
+Partial Module ValueTools
+
+    Private Const LastText As Integer = 999
+
+    ''' <summary>Fills texts(0 To 999) with the placeholders of procedure procedureId.</summary>
+    Sub LoadLabels(ByVal procedureId As Integer, ByRef texts() As String)
+        ReDim texts(LastText)
+        For i As Integer = 0 To LastText
+            texts(i) = "['" & procedureId & ":" & i & "']"
+        Next
+    End Sub
+
+    Sub BuildParameterList(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub CheckForData(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub CheckVariableCount(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub CheckVariables(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub DefaultDirectOptions(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub DisplayInputPage(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub FillLabels(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub GetAnalysisTitles(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub GetColumns(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub GetDesignInformation(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub GetHistoAndXbarChartRules(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub GetPatterns(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub GetStaticTitle(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub GetVariableIndices(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub InitErr(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub InitializeNotes(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub InitializeSectionNames(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub InitializeStrings(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub InitializeVariables(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub LoadCaptions(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub LoadCategoryNames(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub LoadColumnHeaders(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub LoadColumnLabels(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub LoadDescriptions(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub LoadGlobals(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub LoadHeaders(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub LoadInstructions(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub LoadLabelNames(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub LoadLabelTexts(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub LoadMessages(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub LoadPhrases(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub LoadProcStrings(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub LoadProcedure(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub LoadProcedureLabels(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub LoadProcedureText(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub LoadReportTexts(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub LoadRowLabels(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub LoadSectionNames(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub LoadStrings(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub LoadTermNames(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub LoadTitles(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub OpenDatabase(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub ProcName(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub ReadLabels(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub ReadOptions(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub ReadParameters(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub SetArrNDArrString(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+    Sub WriteRichTextBox(ByVal procedureId As Integer, ByRef texts() As String)
+        LoadLabels(procedureId, texts)
+    End Sub
+
+End Module
+End Namespace
