@@ -266,10 +266,12 @@ Partial Module CellWriter
     '---------------------------------------------------------------- variables of an analysis
 
     ''' <summary>
-    ''' Reads a variable list typed on a panel into factors(1 To count), each with its variable's
-    ''' number, name, label, format and kind of data.
+    ''' Reads a variable list typed on a panel (names or numbers, after the sheet's current names)
+    ''' into factors(1 To count), each with its variable's number, name, label, format and kind of
+    ''' data.
     ''' </summary>
     Sub ReadVariables(ByVal spec As String, ByVal listwise As Integer, ByVal defaultReference As Integer, ByRef count As Integer, ByRef factors() As Factors.FactorType)
+        RefreshNames()
         SpecParser.BuildFactors(spec, listwise, defaultReference, count, factors)
         For i As Integer = 1 To count
             PrepareVariable(factors(i).Var)

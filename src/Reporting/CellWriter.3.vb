@@ -131,6 +131,7 @@ Partial Module CellWriter
     Sub ParseColumnList(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
         Dim found As Integer = 0
         Dim numbers() As Integer = Nothing
+        RefreshNames()
         SpecParser.ParseIndexList(0, spec, ReportSettings.ActiveSkin, found, numbers, False, "")
         counts(item) = found
         If found > UBound(columns, 2) Then ReDim Preserve columns(UBound(columns, 1), found)

@@ -222,8 +222,8 @@ Partial Module CellWriter
     Function ComputeLimit(ByVal nameOption As Integer, ByVal addConstant As Double, ByVal power As Integer, ByVal varNo As Integer) As String
         If nameOption = -1 Then Return TransformLabel(power, addConstant, "x")
         If varNo < 1 Then Return ""
-        If varNo > ReportSettings.ActiveSkin OrElse ReportSettings.Columns Is Nothing Then RefreshNames()
-        If varNo > ReportSettings.ActiveSkin Then Return ""
+        If ReportSettings.Columns Is Nothing OrElse varNo > UBound(ReportSettings.Columns) Then RefreshNames()
+        If varNo > UBound(ReportSettings.Columns) Then Return ""
         Dim name As String = ReportSettings.Columns(varNo)
         Dim label As String = GetVarLabel(varNo)
         Select Case nameOption
