@@ -398,7 +398,7 @@ Partial Module CategoryModels
         Dim VariableNames As Integer
         Dim Vars() As Factors.FactorType
         Dim VLab() As String
-        Dim Vt() As Double
+        Dim Vt() As DataTypes.ValueType
         Dim XLab() As String
         Dim XLab1() As String
         Dim XLab2() As String
@@ -434,7 +434,7 @@ Partial Module CategoryModels
             If TVars IsNot Nothing Then cloned.TVars = CType(TVars.Clone, Factors.FactorType())
             If Vars IsNot Nothing Then cloned.Vars = CType(Vars.Clone, Factors.FactorType())
             If VLab IsNot Nothing Then cloned.VLab = CType(VLab.Clone, String())
-            If Vt IsNot Nothing Then cloned.Vt = CType(Vt.Clone, Double())
+            If Vt IsNot Nothing Then cloned.Vt = CType(Vt.Clone, DataTypes.ValueType())
             If XLab IsNot Nothing Then cloned.XLab = CType(XLab.Clone, String())
             If XLab1 IsNot Nothing Then cloned.XLab1 = CType(XLab1.Clone, String())
             If XLab2 IsNot Nothing Then cloned.XLab2 = CType(XLab2.Clone, String())

@@ -166,7 +166,7 @@ Partial Module ChartTypes
         Dim UnKnownType As Integer
         Dim ValueLabels As Double
         Dim Vars() As Factors.FactorType
-        Dim Vt As Double
+        Dim Vt() As DataTypes.ValueType
         Dim Wg() As KMGroupRangeType
         Dim Z(,) As Double
         Dim ZAlpha As Double
