@@ -166,6 +166,10 @@ Module MathHelper
         Return ReadDouble(text)
     End Function
 
+    Function CDblq(ByVal text As String) As Double
+        Return ReadDouble(text)
+    End Function
+
     ''' <summary>A field read from a file without its null padding and surrounding blanks.</summary>
     Function CleanText(ByVal text As String) As String
         Return Trim(Replace(text, vbNullChar, ""))
