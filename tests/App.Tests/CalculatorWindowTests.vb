@@ -33,4 +33,31 @@ Public Class CalculatorWindowTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub SigmaWindowTurnsAConfidenceIntervalIntoSigma()
+        ' sqrt(25) (8.255596 - 0) / (2 t(0.975, 24)) with t = 2.063899.
+        Using f As New FENBEFEN.SigmaFrm()
+            f.Show()
+            Box(f, "TextBox_N").Text = "25"
+            Box(f, "TextBox_Lower").Text = "0"
+            Box(f, "TextBox_Upper").Text = "8.255596"
+            Box(f, "TextBox_Confidence").Text = "0.95"
+            CType(Box(f, "Button_FromInterval"), Button).PerformClick()
+            Assert.Equal(10, CDbl(Box(f, "TextBox_Sigma").Text), 3)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ChiSquareWindowGivesEffectSizeAndTail()
+        Using f As New FENBEFEN.ChiSquareFrm()
+            f.Show()
+            Box(f, "TextBox_ChiSquare").Text = "3.841459"
+            Box(f, "TextBox_N").Text = "100"
+            Box(f, "TextBox_Df").Text = "1"
+            CType(Box(f, "Button_Calculate"), Button).PerformClick()
+            Assert.Equal(0.196, CDbl(Box(f, "TextBox_W").Text), 3)
+            Assert.Equal(0.05, CDbl(Box(f, "TextBox_P").Text), 5)
+        End Using
+    End Sub
+
 End Class
