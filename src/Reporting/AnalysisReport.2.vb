@@ -326,20 +326,20 @@ Partial Friend NotInheritable Class AnalysisReport
 		Next ItemIndex
 
 
-		HeTestKind.PageTitle.Title = StringTable.GetString(855140)
+		HeTestKind.Ptt.Title = StringTable.GetString(855140)
 
-		HeTestKind.PageTitle.Line1a = StringTable.GetString(1108213)
+		HeTestKind.Ptt.Line1a = StringTable.GetString(1108213)
 
-		HeTestKind.PageTitle.Line1b = Parameters2.ReportData.VariableLabels(Parameters2.targetVarIndex) & StringTable.GetString(37189) & Parameters2.ReportData.Vars(Parameters2.targetVarIndex).Ref & StringTable.GetString(36888)
+		HeTestKind.Ptt.Line1b = Parameters2.ReportData.VariableLabels(Parameters2.targetVarIndex) & StringTable.GetString(37189) & Parameters2.ReportData.Vars(Parameters2.targetVarIndex).Ref & StringTable.GetString(36888)
 
 		If Parameters2.numInteractions > 0 Then
-			HeTestKind.PageTitle.Line2a = StringTable.GetString(569377)
-			HeTestKind.PageTitle.Line2b = ReportName
+			HeTestKind.Ptt.Line2a = StringTable.GetString(569377)
+			HeTestKind.Ptt.Line2b = ReportName
 		End If
 
 
-		HeTestKind.PageTitle.Line3a = StringTable.GetString(924)
-		HeTestKind.PageTitle.Line3b = StringTable.GetString(924)
+		HeTestKind.Ptt.Line3a = StringTable.GetString(924)
+		HeTestKind.Ptt.Line3b = StringTable.GetString(924)
 
 		If Grids(36).ParagraphValues(0) = 1 Then FillSummaryTable()
 		If Grids(37).ParagraphValues(0) = 1 Then BuildReport2()

@@ -65,7 +65,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
         Loop
         ReportSettings.PageLayout.OutputWidth = 8 + Data.GroupCount
         PrintFormat.SkipTotal = 1
-        PrintFormat.Page = Report.PageTitle
+        PrintFormat.Page = Report.Ptt
         PrintFormat.Dbl = DefaultIndex
         If HeaderCount = 2 Then
             PrintFormat.NumHeaders = 2

@@ -168,8 +168,8 @@ Partial Friend NotInheritable Class DemingRegressionReport
 
         'Sub-Title 1
         '-------------------------------------------------------------------------------------
-        Document.PageTitle.Line2a = StringTable.GetString(111410)
-        Document.PageTitle.Line2b = StringTable.GetString(622460)
+        Document.Ptt.Line2a = StringTable.GetString(111410)
+        Document.Ptt.Line2b = StringTable.GetString(622460)
         Document.TitleRuler = Rulers(1)
 
         ReportPrinter.WriteTitleBlock(Document)

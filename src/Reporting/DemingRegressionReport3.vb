@@ -144,7 +144,7 @@ Partial Friend NotInheritable Class DemingRegressionReport3
 
         ' Page numbering restarts for this report.
         ReportSettings.PageLayout.PageNumber = 0
-        OutputDocument.PageTitle.Title = StringTable.GetString(155453)
+        OutputDocument.Ptt.Title = StringTable.GetString(155453)
         Call RunDemingRegression()
         ' RunDemingRegression reports failure through ErrorMessage, so any text here stops the
         ' report before anything is written to the document.
@@ -157,8 +157,8 @@ Partial Friend NotInheritable Class DemingRegressionReport3
         For groupLevel = 1 To Analysis.NumGroupingLevels
             'Grouping Label
             If Analysis.NumGroupingLevels > 1 Then
-                OutputDocument.PageTitle.Line2a = StringTable.GetString(111410)
-                OutputDocument.PageTitle.Line2b = Analysis.GroupingLabels(groupLevel)
+                OutputDocument.Ptt.Line2a = StringTable.GetString(111410)
+                OutputDocument.Ptt.Line2b = Analysis.GroupingLabels(groupLevel)
             End If
             ' A group with a beta error gets only its header.
             If Not Analysis.Group(groupLevel).BetaError Then

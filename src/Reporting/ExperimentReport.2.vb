@@ -140,7 +140,7 @@ Namespace Reporting
          End If
          ReportPrinter.ResetDocument(Writer)
          ProgressReporter.DoEvents2()
-         Writer.PageTitle.Title = Titles(1)
+         Writer.Ptt.Title = Titles(1)
          InitializeRulers()
          ReportSettings.PageLayout.PageBreakFlag = 0
          Writer.TitleRuler = Rulers(2)

@@ -125,63 +125,63 @@ Partial Friend NotInheritable Class FactorAnalysisReport
 
 	Private Sub BuildPageTitle()
 		ReportSettings.PageLayout.CurrentPage = 0
-		Document.PageTitle.Title = Messages(1)
-		Document.PageTitle.Line1a = LabelPrefix & StringTable.GetString(920340)
+		Document.Ptt.Title = Messages(1)
+		Document.Ptt.Line1a = LabelPrefix & StringTable.GetString(920340)
 		' Up to five names are listed with separators; with more, only the first and last are
 		' shown around a range separator.
 		If (NumFactors <= 5) Then
 			For VarIndex = 1 To NumFactors
 				CellText = ColumnWriter.FormatFactor(Factors(VarIndex), FactorOptions, 0)
 				' This appends to Line1b, so Line1b must be empty before this runs.
-				Document.PageTitle.Line1b = Document.PageTitle.Line1b & CellText
+				Document.Ptt.Line1b = Document.Ptt.Line1b & CellText
 				If VarIndex < NumFactors Then
-					Document.PageTitle.Line1b = Document.PageTitle.Line1b & StringTable.GetString(191313)
+					Document.Ptt.Line1b = Document.Ptt.Line1b & StringTable.GetString(191313)
 				End If
 			Next VarIndex
 			CellText = ""
 		Else
 			Line1PartA = ColumnWriter.FormatFactor(Factors(1), FactorOptions, 0)
 			Line1PartB = ColumnWriter.FormatFactor(Factors(NumFactors), FactorOptions, 0)
-			Document.PageTitle.Line1b = Line1PartA & StringTable.GetString(920361) & Line1PartB
+			Document.Ptt.Line1b = Line1PartA & StringTable.GetString(920361) & Line1PartB
 			Line1PartA = ""
 			Line1PartB = ""
 		End If
-		Document.PageTitle.Line2a = XLabelPrefix & StringTable.GetString(920340)
+		Document.Ptt.Line2a = XLabelPrefix & StringTable.GetString(920340)
 		ProgressReporter.DoEvents2()
 		If (NumObservations <= 5) Then
 			' Factors holds factors first, then observations from NumFactors + 1, then selected
 			' variables up to NumVariables.
 			For VarIndex = NumFactors + 1 To NumFactors + NumObservations
 				CellText = ColumnWriter.FormatFactor(Factors(VarIndex), FactorOptions, 0)
-				Document.PageTitle.Line2b = Document.PageTitle.Line2b & CellText
+				Document.Ptt.Line2b = Document.Ptt.Line2b & CellText
 				If VarIndex < NumFactors + NumObservations Then
-					Document.PageTitle.Line2b = Document.PageTitle.Line2b & StringTable.GetString(191313)
+					Document.Ptt.Line2b = Document.Ptt.Line2b & StringTable.GetString(191313)
 				End If
 			Next VarIndex
 			CellText = ""
 		Else
 			Line1PartA = ColumnWriter.FormatFactor(Factors(NumFactors + 1), FactorOptions, 0)
 			Line1PartB = ColumnWriter.FormatFactor(Factors(NumObservations + NumFactors), FactorOptions, 0)
-			Document.PageTitle.Line2b = Line1PartA & StringTable.GetString(920361) & Line1PartB
+			Document.Ptt.Line2b = Line1PartA & StringTable.GetString(920361) & Line1PartB
 			Line1PartA = ""
 			Line1PartB = ""
 		End If
 		ProgressReporter.DoEvents2()
 		If (NumSelectedVars > 0) Then
-			Document.PageTitle.Line3a = StringTable.GetString(920370)
+			Document.Ptt.Line3a = StringTable.GetString(920370)
 			If (NumSelectedVars <= 5) Then
 				For VarIndex = NumObservations + NumFactors + 1 To NumVariables
 					CellText = ColumnWriter.FormatFactor(Factors(VarIndex), FactorOptions, 0)
-					Document.PageTitle.Line3b = Document.PageTitle.Line3b & CellText
+					Document.Ptt.Line3b = Document.Ptt.Line3b & CellText
 					If VarIndex < NumVariables Then
-						Document.PageTitle.Line3b = Document.PageTitle.Line3b & StringTable.GetString(191313)
+						Document.Ptt.Line3b = Document.Ptt.Line3b & StringTable.GetString(191313)
 					End If
 				Next VarIndex
 				CellText = ""
 			Else
 				Line1PartA = ColumnWriter.FormatFactor(Factors(NumObservations + NumFactors + 1), FactorOptions, 0)
 				Line1PartB = ColumnWriter.FormatFactor(Factors(NumVariables), FactorOptions, 0)
-				Document.PageTitle.Line3b = Line1PartA & StringTable.GetString(50054) & Messages(24) & StringTable.GetString(50054) & Line1PartB
+				Document.Ptt.Line3b = Line1PartA & StringTable.GetString(50054) & Messages(24) & StringTable.GetString(50054) & Line1PartB
 				Line1PartA = ""
 				Line1PartB = ""
 			End If

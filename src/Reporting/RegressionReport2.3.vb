@@ -11,15 +11,15 @@ Namespace Reporting
             'Purpose: Does all of the work for printing
 
             '       Open Page
-            _printTarget.PageTitle.Title = StringTable.GetString(1166813)
-            _printTarget.PageTitle.Line1a = StringTable.GetString(812119)
-            _printTarget.PageTitle.Line1b = _analysis.Model2.VLab(_analysis.YPos)
-            _printTarget.PageTitle.Line2a = ""
-            _printTarget.PageTitle.Line2b = ""
-            _printTarget.PageTitle.Line3a = ""
-            _printTarget.PageTitle.Line3b = ""
-            If _analysis.ZWarn <> 0 Then _printTarget.PageTitle.Line3a = ReportPrinter.BuildPageLabel()
-            If Len(_analysis.Warning) > 0 Then _printTarget.PageTitle.Line4a = _analysis.Warning
+            _printTarget.Ptt.Title = StringTable.GetString(1166813)
+            _printTarget.Ptt.Line1a = StringTable.GetString(812119)
+            _printTarget.Ptt.Line1b = _analysis.Model2.VLab(_analysis.YPos)
+            _printTarget.Ptt.Line2a = ""
+            _printTarget.Ptt.Line2b = ""
+            _printTarget.Ptt.Line3a = ""
+            _printTarget.Ptt.Line3b = ""
+            If _analysis.ZWarn <> 0 Then _printTarget.Ptt.Line3a = ReportPrinter.BuildPageLabel()
+            If Len(_analysis.Warning) > 0 Then _printTarget.Ptt.Line4a = _analysis.Warning
 
             ReportSettings.PageLayout.PageBreakFlag = 0
             If _optionItems(257).ParagraphValues(0) <> 0 Then WriteFitStatistics()

@@ -13,7 +13,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
         ReportPrinter.AddSectionEntry(63, 63, TableNumber, SectionList)
 		ReportSettings.PageLayout.OutputWidth = 4 + CountPlots
         Global.Reporting.MatrixPrinter.ResetPrintType(MatrixPrinter)
-		MatrixPrinter.Page = ReportHeader.PageTitle
+		MatrixPrinter.Page = ReportHeader.Ptt
 		MatrixPrinter.SectionTitle = Messages(63)
 		MatrixPrinter.Dbl = ZeroValue
 		' Format Columns
@@ -76,7 +76,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
         ReportPrinter.AddSectionEntry(29, 29, TableNumber, SectionList)
 		ReportSettings.PageLayout.OutputWidth = 4 + CountPlots
         Global.Reporting.MatrixPrinter.ResetPrintType(MatrixPrinter)
-		MatrixPrinter.Page = ReportHeader.PageTitle
+		MatrixPrinter.Page = ReportHeader.Ptt
 		MatrixPrinter.SectionTitle = Messages(29)
 		MatrixPrinter.Dbl = ZeroValue
         MatrixPrinter.ColFormat(1) = FormatSpecs(3)
@@ -155,7 +155,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
         ReportPrinter.AddSectionEntry(156, 12, TableNumber, SectionList)
 		ReportSettings.PageLayout.OutputWidth = 4 + TargetIndex
 		Global.Reporting.MatrixPrinter.ResetPrintType(MatrixPrinter)
-		MatrixPrinter.Page = ReportHeader.PageTitle
+		MatrixPrinter.Page = ReportHeader.Ptt
 		MatrixPrinter.SectionTitle = Messages(12)
 		MatrixPrinter.Dbl = ZeroValue
 		' Format Columns
@@ -190,7 +190,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
 
         ReportPrinter.AddSectionEntry(158, 79, TableNumber, SectionList)
 
-		MatrixPrinter.Page = ReportHeader.PageTitle
+		MatrixPrinter.Page = ReportHeader.Ptt
 
 		MatrixPrinter.Dbl = ZeroValue
 		MatrixPrinter.FixedColumn = 1

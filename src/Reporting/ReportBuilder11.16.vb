@@ -9,7 +9,7 @@ Namespace Reporting
             NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(608804))
             ReportSettings.PageLayout.OutputWidth = 4 + _regressionResult.NaxPlusOne
             MatrixPrinter.ResetPrintType(_matrixPrint)
-            _matrixPrint.Page = _header.PageTitle
+            _matrixPrint.Page = _header.Ptt
             ' Mode 1 takes Nax rows of correlation eigenvalues; any other mode takes Nax + 1 rows
             ' of cross-products eigenvalues.
             If _analysisMode = 1 Then

@@ -62,7 +62,7 @@ Partial Friend NotInheritable Class ReportBuilder12
         ReportSettings.PageLayout.OutputWidth = 8 + _dataSet.GroupCount
 
         MatrixPrinter.SkipTotal = 1
-        MatrixPrinter.Page = _report.PageTitle
+        MatrixPrinter.Page = _report.Ptt
         MatrixPrinter.Dbl = DoubleFlag
         If HeaderLevels = 2 Then
             MatrixPrinter.NumHeaders = 2

@@ -270,9 +270,9 @@ Partial Friend NotInheritable Class ReportBuilder21
         ReportSettings.PageLayout.PageBreakFlag = -1
         ReportSettings.PageLayout.CurrentPage = 0
 
-        ReportPrinter.ResetPageTitle(Sheet.PageTitle)
+        ReportPrinter.ResetPageTitle(Sheet.Ptt)
         ' _headerNames is filled by LoadInstructions above, and element 1 becomes the page title.
-        Sheet.PageTitle.Title = _headerNames(1)
+        Sheet.Ptt.Title = _headerNames(1)
 
 
         '~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~
@@ -281,10 +281,10 @@ Partial Friend NotInheritable Class ReportBuilder21
 
         For LabelIndex = 1 To LabelCount
 
-            Sheet.PageTitle.Line1a = StringTable.GetString(1288617)
+            Sheet.Ptt.Line1a = StringTable.GetString(1288617)
             ' Line1b takes the group's first label, Label(0). The title lines are set again for
             ' every group.
-            Sheet.PageTitle.Line1b = DataTypes(LabelIndex).Label(0)
+            Sheet.Ptt.Line1b = DataTypes(LabelIndex).Label(0)
 
             ' The group number is appended to the note text, so group 3 gives the note followed by
             ' "3".

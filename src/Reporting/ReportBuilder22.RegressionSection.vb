@@ -104,7 +104,7 @@ Partial Friend NotInheritable Class ReportBuilder22
         ReportSettings.PageLayout.OutputWidth = 4 + Results.NaxPlusOne
 
         MatrixPrinter.ResetPrintType(PrintFormat)
-        PrintFormat.Page = _document.PageTitle
+        PrintFormat.Page = _document.Ptt
 
         ' Mode 1 uses the CorrEv values over Nax rows. Any other mode uses AxxEv over Nax + 1
         ' rows.

@@ -188,11 +188,11 @@ Partial Friend NotInheritable Class ReportBuilder26
             If _errorMessage <> "" Then GoTo L2
 
             'Put column labels into table structure
-            _reportDocument.PageTitle.Title = StringTable.GetString(348494)  'Probability Info
+            _reportDocument.Ptt.Title = StringTable.GetString(348494)  'Probability Info
             ' The design subtitle is only added when exactly one variable is reported.
             If _lineSpacing = 1 Then
-                _reportDocument.PageTitle.Line1a = StringTable.GetString(340341)
-                _reportDocument.PageTitle.Line1b = _statistics.DesignText
+                _reportDocument.Ptt.Line1a = StringTable.GetString(340341)
+                _reportDocument.Ptt.Line1b = _statistics.DesignText
             End If
 
             ' Integer flags from settings act as booleans here, so any nonzero value enables the

@@ -7,31 +7,31 @@ Partial Friend NotInheritable Class ReportBuilder5
         _baseOffset = RegressionSolver.GetBaseOffset(_model.Nax, _model.Model2.NoInt, _model.i, _model.Model2.XLab, _model.SkipChars)
 
         If _model.Robust.Active = 0 Then
-            _header.PageTitle.Title = StringTable.GetString(1166267)
+            _header.Ptt.Title = StringTable.GetString(1166267)
         Else
-            _header.PageTitle.Title = StringTable.GetString(1162827)
+            _header.Ptt.Title = StringTable.GetString(1162827)
             Select Case _model.Robust.RType
-                Case 0 : _header.PageTitle.Title = _header.PageTitle.Title & StringTable.GetString(1162894)
-                Case 1 : _header.PageTitle.Title = _header.PageTitle.Title & StringTable.GetString(1162929)
-                Case 2 : _header.PageTitle.Title = _header.PageTitle.Title & StringTable.GetString(1162968)
+                Case 0 : _header.Ptt.Title = _header.Ptt.Title & StringTable.GetString(1162894)
+                Case 1 : _header.Ptt.Title = _header.Ptt.Title & StringTable.GetString(1162929)
+                Case 2 : _header.Ptt.Title = _header.Ptt.Title & StringTable.GetString(1162968)
             End Select
             ' An RType other than 0, 1 or 2 adds no type text, but Robust.C is still appended.
-            _header.PageTitle.Title = _header.PageTitle.Title & _model.Robust.C & StringTable.GetString(36888)
+            _header.Ptt.Title = _header.Ptt.Title & _model.Robust.C & StringTable.GetString(36888)
         End If
 
-        _header.PageTitle.Line1a = StringTable.GetString(1080295)
-        _header.PageTitle.Line1b = _model.Model2.VLab(_model.YPos)
+        _header.Ptt.Line1a = StringTable.GetString(1080295)
+        _header.Ptt.Line1b = _model.Model2.VLab(_model.YPos)
 
 0050:   If _model.FreqColumn > 0 Then
-            _header.PageTitle.Line2a = StringTable.GetString(809229)
-            _header.PageTitle.Line2b = _model.Model2.VLab(_model.FreqPos)
+            _header.Ptt.Line2a = StringTable.GetString(809229)
+            _header.Ptt.Line2b = _model.Model2.VLab(_model.FreqPos)
         Else
             ' Both frequency lines are cleared so that labels from an earlier run do not remain
             ' when no frequency column is set.
-            _header.PageTitle.Line2a = "" : _header.PageTitle.Line2b = ""
+            _header.Ptt.Line2a = "" : _header.Ptt.Line2b = ""
         End If
 
-0060:   _header.PageTitle.Line3a = "" : _header.PageTitle.Line3b = ""
+0060:   _header.Ptt.Line3a = "" : _header.Ptt.Line3b = ""
 
         ReportSettings.PageLayout.PageBreakFlag = 0
 

@@ -9,41 +9,41 @@ Partial Friend NotInheritable Class ReportBuilder6
 #Region "Private Sub BuildTitle"
 	Private Sub BuildTitle()
 
-		_header.PageTitle.Title = _labels2(1)
+		_header.Ptt.Title = _labels2(1)
 		If _regressionModel.Robust.Active = 0 Then
-			_header.PageTitle.Title = StringTable.GetString(862299)
+			_header.Ptt.Title = StringTable.GetString(862299)
 		Else
-			_header.PageTitle.Title = StringTable.GetString(1162827)
+			_header.Ptt.Title = StringTable.GetString(1162827)
 			Select Case _regressionModel.Robust.RType
 				Case 0
-					_header.PageTitle.Title = _header.PageTitle.Title & StringTable.GetString(1162894)
+					_header.Ptt.Title = _header.Ptt.Title & StringTable.GetString(1162894)
 				Case 1
-					_header.PageTitle.Title = _header.PageTitle.Title & StringTable.GetString(1162929)
+					_header.Ptt.Title = _header.Ptt.Title & StringTable.GetString(1162929)
 				Case 2
-					_header.PageTitle.Title = _header.PageTitle.Title & StringTable.GetString(1162968)
+					_header.Ptt.Title = _header.Ptt.Title & StringTable.GetString(1162968)
 			End Select
-			_header.PageTitle.Title = _header.PageTitle.Title & CStr(_regressionModel.Robust.C) & StringTable.GetString(36888)
+			_header.Ptt.Title = _header.Ptt.Title & CStr(_regressionModel.Robust.C) & StringTable.GetString(36888)
 		End If
 
-		_header.PageTitle.Line1a = StringTable.GetString(812119)
-		_header.PageTitle.Line1b = _regressionModel.Model2.VLab(_regressionModel.YPos)
+		_header.Ptt.Line1a = StringTable.GetString(812119)
+		_header.Ptt.Line1b = _regressionModel.Model2.VLab(_regressionModel.YPos)
 
 		If _regressionModel.FreqColumn > 0 Then
-			_header.PageTitle.Line2a = StringTable.GetString(809229)
-			_header.PageTitle.Line2b = _regressionModel.Model2.VLab(_regressionModel.FreqPos)
+			_header.Ptt.Line2a = StringTable.GetString(809229)
+			_header.Ptt.Line2b = _regressionModel.Model2.VLab(_regressionModel.FreqPos)
 		Else
-			_header.PageTitle.Line2a = ""
-			_header.PageTitle.Line2b = ""
+			_header.Ptt.Line2a = ""
+			_header.Ptt.Line2b = ""
 		End If
 
-		_header.PageTitle.Line3a = ""
-		_header.PageTitle.Line3b = ""
+		_header.Ptt.Line3a = ""
+		_header.Ptt.Line3b = ""
 		If _regressionModel.ZWarn <> 0 Then
-			_header.PageTitle.Line3a = ReportPrinter.BuildPageLabel()
+			_header.Ptt.Line3a = ReportPrinter.BuildPageLabel()
 		End If
 
 		'Warning
-		If Len(_regressionModel.Warning) > 0 Then _header.PageTitle.Line4a = _regressionModel.Warning
+		If Len(_regressionModel.Warning) > 0 Then _header.Ptt.Line4a = _regressionModel.Warning
 
 		ReportSettings.PageLayout.PageBreakFlag = 0
 

@@ -218,10 +218,10 @@ LblErreur:
         ' numeric cell written below with DecimalPt uses this value.
         DecimalPt = 0
         ReportSettings.PageLayout.OutputWidth = 7
-        ReportSection.PageTitle.Title = LabelTable(1)
-        ReportSection.PageTitle.Line1b = ""
-        ReportSection.PageTitle.Line3a = ""
-        ReportSection.PageTitle.Line3b = ""
+        ReportSection.Ptt.Title = LabelTable(1)
+        ReportSection.Ptt.Line1b = ""
+        ReportSection.Ptt.Line3a = ""
+        ReportSection.Ptt.Line3b = ""
         ReportSettings.PageLayout.PageBreakFlag = 0
         ReportPrinter.AddSectionEntry(0, 32, SectionCount, ListeType)
         ReportSection.TitleRuler = StyleSlots(2)

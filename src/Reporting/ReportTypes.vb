@@ -619,7 +619,6 @@ Partial Module ReportTypes
         Public FirstSectionTitle As Integer
         Public FirstTopTitle As Integer
         Public Italics As Integer
-        Public PageTitle As PageTitleType
         Public PictureHeight As Double
         Public PictureSizeFlag As Integer
         Public PictureWidth As Double

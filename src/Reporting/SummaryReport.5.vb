@@ -160,7 +160,7 @@ Partial Friend NotInheritable Class SummaryReport
 
 		'Matrix layout
 		Call MatrixPrinter.ResetPrintType(_matrixPrinter)
-		_matrixPrinter.Page = _tableFormat.PageTitle
+		_matrixPrinter.Page = _tableFormat.Ptt
 		_matrixPrinter.SectionTitle = _messageTexts(115)
 		_matrixPrinter.Dbl = Capacity
 		' Six column formats match MaxColumns set below.
