@@ -125,7 +125,7 @@ Partial Public Class PanelFrm
 						Case 3, 98
 							Call LoadValues()
 						Case 70, 71
-							Call UpdateDependentFields()
+							Call UpdateSubsets()
 					End Select
 					System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 				Case 161

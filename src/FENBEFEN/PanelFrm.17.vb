@@ -183,16 +183,16 @@ Partial Public NotInheritable Class PanelFrm
         End Select
     End Sub
 
-    Private Sub Button1_ClickEvent(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ColorButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim j As Integer = Array.IndexOf(Me.Button1, sender)
     End Sub
-    Private Sub Picturebox1_ClickEvent(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim j As Integer = Array.IndexOf(Me.Picturebox1, sender)
     End Sub
     ''' <summary>
     ''' Stores the new state, then applies the procedure-specific rules for that box.
     ''' </summary>
-    Private Sub Checkbox1_ClickEvent(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CheckBox_CheckStateChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim chk As CheckBoxNC
         Dim i As Integer = Array.IndexOf(Me.Checkbox1, sender)
         ' Stores 0 for unchecked and 1 for checked. Other code compares against exactly 0 and 1,
@@ -255,7 +255,7 @@ Partial Public NotInheritable Class PanelFrm
                 Cursor.Current = Cursors.Default
         End Select
     End Sub
-    Private Sub RadioButton1_ClickEvent(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub RadioButton_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim j As Integer = Array.IndexOf(Me.RadioButton1, sender)
         ' Stores 1 when selected and 0 otherwise, the same as the check boxes.
         Select Case RadioButton1(j).Checked
@@ -270,7 +270,7 @@ Partial Public NotInheritable Class PanelFrm
             End If
         End If
     End Sub
-    Private Sub Combobox1_ClickEvent(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ComboBox_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' While the layout is being built, the combo's value is not stored and no key action runs.
         ' The ProcIdNum block below still runs, so the 164, 166 and 401 cases check the flag
         ' again.
@@ -330,7 +330,7 @@ Partial Public NotInheritable Class PanelFrm
         Dim j As Integer = Array.IndexOf(Me.Combobox1, sender)
         ' Passes the array element itself as sender so that Array.IndexOf finds it. A control
         ' outside Combobox1 would give -1 and fail on indexing.
-        Combobox1_ClickEvent(Me.Combobox1(j), New System.EventArgs())
+        ComboBox_TextChanged(Me.Combobox1(j), New System.EventArgs())
     End Sub
 End Class
 End Namespace

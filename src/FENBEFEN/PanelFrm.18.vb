@@ -87,7 +87,7 @@ Partial Public NotInheritable Class PanelFrm
                     Case 110 'Design Type
                         Call LoadValues()
                     Case 161
-                        Call Check_Corr_DesignCodes()
+                        Call UpdateSubsets()
                 End Select
                 System.Windows.Forms.Cursor.Current = Cursors.Default
 
@@ -288,9 +288,9 @@ Partial Public NotInheritable Class PanelFrm
             Exit Sub
         End If
 
-        ' Layout.ColumnWidths is one-based, so entry i holds the width of zero-based column i - 1.
+        ' Layout.Weights is one-based, so entry i holds the width of zero-based column i - 1.
         For i As Integer = 1 To Spreadsheet(PresentSSIndx).Sheets(0).ColumnCount
-            Layout.ColumnWidths(i) = Spreadsheet(PresentSSIndx).Sheets(0).Columns(i - 1).Width
+            Layout.Weights(i) = Spreadsheet(PresentSSIndx).Sheets(0).Columns(i - 1).Width
         Next i
 
         ' The stored text is rebuilt so the new widths go with the saved table.

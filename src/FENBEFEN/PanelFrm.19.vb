@@ -37,7 +37,7 @@ Partial Public Class PanelFrm
 					Layout.NumLoadCaps = 3
 					Layout.MaxCols = 101
 					' ReDim without Preserve clears any custom column widths recorded earlier.
-					ReDim Layout.LoadCapWidth(Layout.MaxCols)
+					ReDim Layout.Weights(Layout.MaxCols)
 					
 					Spreadsheet(WhichROC).SuspendLayout()
 					Spreadsheet(WhichROC).ScrollBarShowMax = True
@@ -106,7 +106,7 @@ Partial Public Class PanelFrm
 					Layout.MaxRows = 101
 					Layout.NumLoadCaps = 2
 					Layout.MaxCols = 101
-					ReDim Layout.LoadCapWidth(Layout.MaxCols)
+					ReDim Layout.Weights(Layout.MaxCols)
 					
 					Spreadsheet(WhichROC).SuspendLayout()
 					Spreadsheet(WhichROC).ScrollBarShowMax = True
@@ -159,7 +159,7 @@ Partial Public Class PanelFrm
 					Layout.MaxRows = 11
 					Layout.NumLoadCaps = 3
 					Layout.MaxCols = 102
-					ReDim Layout.LoadCapWidth(Layout.MaxCols)
+					ReDim Layout.Weights(Layout.MaxCols)
 					
 					Spreadsheet(WhichROC).SuspendLayout()
 					Spreadsheet(WhichROC).ScrollBarShowMax = True
@@ -244,7 +244,7 @@ Partial Public Class PanelFrm
 		
 		Call ConfigureSheet(WhichROC, Spreadsheet(WhichROC).Sheets(0))
 		
-		Spreadsheet(WhichROC).FocusRenderer = DataTypes.vsStandardFRen
+		Spreadsheet(WhichROC).FocusRenderer = DataTypes.FocusRenderer
 		
 		_isRunning = Holder
 		
@@ -271,16 +271,16 @@ Partial Public Class PanelFrm
 		Delim = StringTable.GetString(339476)
 		CellDelim = StringTable.GetString(339479)
 		
-		Txt = Layout.NumberOfRows & Delim
-		Txt = Txt & Layout.NumberOfCols & Delim
+		Txt = Layout.RowCount & Delim
+		Txt = Txt & Layout.ColumnCount & Delim
 		
-		For J = 1 To Layout.NumberOfRows
-			For J2 = 1 To Layout.NumberOfCols
+		For J = 1 To Layout.RowCount
+			For J2 = 1 To Layout.ColumnCount
 				Txt2 = ""
 				' The end of a row gets the same CellDelim as any other cell, so a reader must
 				' split rows using the column count.
-				If (J < Layout.NumberOfRows) Or (J2 < Layout.NumberOfCols) Then Txt2 = CellDelim
-				Txt = Txt & Layout.LoadGrpPnl(J, J2) & Txt2
+				If (J < Layout.RowCount) Or (J2 < Layout.ColumnCount) Then Txt2 = CellDelim
+				Txt = Txt & Layout.Labels(J, J2) & Txt2
 			Next J2
 		Next J
 		
@@ -288,28 +288,28 @@ Partial Public Class PanelFrm
 		
 		' This overwrites the save-column lists held in Layout, which LoadSheetData later reads
 		' back.
-		ReDim Layout.SaveColsList(Layout.NumberOfCols)
-		ReDim Layout.SaveColWidth(Layout.NumberOfCols)
-		Layout.NumSaveCols = 0
+		ReDim Layout.Indexes(Layout.ColumnCount)
+		ReDim Layout.Values(Layout.ColumnCount)
+		Layout.ValueCount = 0
 		
-		For J = 1 To Layout.NumberOfCols
+		For J = 1 To Layout.ColumnCount
 			' Only widths that have been set (non-zero) and differ from the sheet's default width
 			' are written. LoadCapWidth must cover index NumberOfCols.
-			If (Layout.LoadCapWidth(J) <> 0) And (Layout.LoadCapWidth(J) <> Spreadsheet(WhichROC).Sheets(0).Columns.Default.Width) Then
-				Layout.NumSaveCols = Layout.NumSaveCols + 1
-				Layout.SaveColsList(Layout.NumSaveCols) = J
-				Layout.SaveColWidth(Layout.NumSaveCols) = Layout.LoadCapWidth(J)
+			If (Layout.Weights(J) <> 0) And (Layout.Weights(J) <> Spreadsheet(WhichROC).Sheets(0).Columns.Default.Width) Then
+				Layout.ValueCount = Layout.ValueCount + 1
+				Layout.Indexes(Layout.ValueCount) = J
+				Layout.Values(Layout.ValueCount) = Layout.Weights(J)
 			End If
 		Next J
 		
 		
-		Txt = Txt & Layout.NumSaveCols & Delim
+		Txt = Txt & Layout.ValueCount & Delim
 		
-		For J = 1 To Layout.NumSaveCols
-			Txt = Txt & Layout.SaveColsList(J) & CellDelim
+		For J = 1 To Layout.ValueCount
+			Txt = Txt & Layout.Indexes(J) & CellDelim
 			
-			Txt = Txt & Layout.SaveColWidth(J)
-			If J < Layout.NumSaveCols Then Txt = Txt & CellDelim
+			Txt = Txt & Layout.Values(J)
+			If J < Layout.ValueCount Then Txt = Txt & CellDelim
 		Next J
 		
 		BuildClipboardText = Txt
@@ -341,10 +341,10 @@ Partial Public Class PanelFrm
 			Dim LastCol As Integer
 			' The saved grid is clamped to the sheet. A 100-column save loaded into a 50-column
 			' sheet drops columns 51 to 100 without error.
-			LastCol = MathHelper.Min(Layout.NumberOfCols, Spreadsheet(WhichROC).Sheets(0).ColumnCount)
+			LastCol = MathHelper.Min(Layout.ColumnCount, Spreadsheet(WhichROC).Sheets(0).ColumnCount)
 			
 			Dim LastRow As Integer
-			LastRow = MathHelper.Min(Layout.NumberOfRows, Spreadsheet(WhichROC).Sheets(0).RowCount)
+			LastRow = MathHelper.Min(Layout.RowCount, Spreadsheet(WhichROC).Sheets(0).RowCount)
 			
 			Dim I, J As Integer
 			
@@ -352,17 +352,17 @@ Partial Public Class PanelFrm
 				For J = 1 To LastRow
 					' Empty saved cells are skipped, so the matching sheet cells keep whatever
 					' they already hold.
-					If Layout.LoadGrpPnl(J, I) <> "" Then _
-					   Call CellWriter.LoadPanelSave(Spreadsheet(WhichROC).Sheets(0), J, I, Layout.LoadGrpPnl(J, I))
+					If Layout.Labels(J, I) <> "" Then _
+					   Call CellWriter.LoadPanelSave(Spreadsheet(WhichROC).Sheets(0), J, I, Layout.Labels(J, I))
 				Next J
 			Next I
 			
 			Dim J2 As Integer
-			For J2 = 1 To Layout.NumSaveCols
+			For J2 = 1 To Layout.ValueCount
 				' Saved column numbers are 1-based, so column 5 sets sheet column index 4. Numbers
 				' beyond ColumnCount are ignored.
-				If Layout.SaveColsList(J2) <= Spreadsheet(WhichROC).Sheets(0).ColumnCount Then _
-				   Spreadsheet(WhichROC).Sheets(0).Columns(Layout.SaveColsList(J2) - 1).Width = Layout.SaveColWidth(J2)
+				If Layout.Indexes(J2) <= Spreadsheet(WhichROC).Sheets(0).ColumnCount Then _
+				   Spreadsheet(WhichROC).Sheets(0).Columns(Layout.Indexes(J2) - 1).Width = Layout.Values(J2)
 			Next J2
 			
 			If CreateNewPanel Then

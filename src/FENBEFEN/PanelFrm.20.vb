@@ -362,5 +362,12 @@ Partial Public Class PanelFrm
         Next j
 
     End Sub
+
+    ''' <summary>
+    ''' Puts value into the cell at the 1-based row and column, where GetCellValue reads it.
+    ''' </summary>
+    Private Sub SetCellValue(ByVal sheetView As FarPoint.Win.Spread.SheetView, ByVal row As Integer, ByVal column As Integer, ByVal value As Object)
+        sheetView.SetValue(row - 1, column - 1, value)
+    End Sub
 End Class
 End Namespace

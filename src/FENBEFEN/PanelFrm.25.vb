@@ -316,9 +316,9 @@ Partial Public NotInheritable Class PanelFrm
 						
 						ButtonMetrics.LoadGridFromString(.Value(i), TableGrid, True)
 						RowMin = 1
-						RowMax = TableGrid.MaxRow
+						RowMax = TableGrid.RowCount
 						ColMin = 1
-						ColMax = TableGrid.MaxCol
+						ColMax = TableGrid.ColumnCount
 						RowHeading = ""
 						ColHeading = ""
 						
@@ -410,14 +410,14 @@ Partial Public NotInheritable Class PanelFrm
 							ReDim RowList(NumRows)
 							For r = RowMin To RowMax
 								RowCounter += 1
-								RowList(RowCounter) = TableGrid.Cells(r, ColMin - 1)
+								RowList(RowCounter) = TableGrid.Labels(r, ColMin - 1)
 							Next
 						End If
 						If RowMin - 1 > 0 Then
 							ReDim ColList(NumCols)
 							For c = ColMin To ColMax
 								ColCounter += 1
-								ColList(ColCounter) = TableGrid.Cells(RowMin - 1, c)
+								ColList(ColCounter) = TableGrid.Labels(RowMin - 1, c)
 							Next
 						End If
 						RowCounter = 0
@@ -427,7 +427,7 @@ Partial Public NotInheritable Class PanelFrm
 							ColCounter = 0
 							For c = ColMin To ColMax
 								ColCounter += 1
-								CellString(RowCounter, ColCounter) = TableGrid.Cells(r, c)
+								CellString(RowCounter, ColCounter) = TableGrid.Labels(r, c)
 							Next
 						Next
 						ReportPrinter.WriteBlankLine(He)

@@ -165,16 +165,16 @@ Partial Public NotInheritable Class TwoMeansGS
     'details : Read the numeric grid of rows and stages.
     Private Sub LoadGrid(ByVal AS10 As Integer, ByRef Array2(,) As Double)
         Dim GtKOut As ButtonMetrics.RecordState
-        GtKOut.Plan = New String(0, 0) {}
-        GtKOut.Leng = New Single(0) {}
-        GtKOut.[Case] = New Integer(0) {}
-        GtKOut.Widt = New Single(0) {}
+        GtKOut.Labels = New String(0, 0) {}
+        GtKOut.Values = New Single(0) {}
+        GtKOut.Indexes = New Integer(0) {}
+        GtKOut.Weights = New Single(0) {}
         ' Row 0 and column 0 stay unused; values go in 1..AS10 by 1..NumStages.
         ReDim Array2(AS10, _looks(0).NumStages)
-        GtKOut.PrintFlag = 2
-        GtKOut.NumStages = _looks(0).NumStages
-        GtKOut.Col = AS10
-        GtKOut.Row = AS10
+        GtKOut.Mode = 2
+        GtKOut.ColumnCount = _looks(0).NumStages
+        GtKOut.RowCount = AS10
+        GtKOut.MaxRows = AS10
         Call ButtonMetrics.LoadGridFromString(CStr(PlotTemplates(1).ParagraphValues(0)), GtKOut, False)
         Dim AS14 As Integer, AS15 As Integer, row3 As Integer, col3 As Integer
         Dim AS1 As String
@@ -184,7 +184,7 @@ Partial Public NotInheritable Class TwoMeansGS
                 ' AS15 + 1. For example, row 1 stage 1 comes from Plan(3, 2).
                 row3 = AS14 + 2
                 col3 = AS15 + 1
-                AS1 = Trim(GtKOut.Plan(row3, col3))
+                AS1 = Trim(GtKOut.Labels(row3, col3))
                 ' A blank or non-numeric cell keeps the missing-value marker.
                 Array2(AS14, AS15) = -1.7E+308
                 If Trim(AS1) <> "" Then
@@ -204,14 +204,14 @@ Partial Public NotInheritable Class TwoMeansGS
     Private Sub LoadRow(ByVal AS9 As Integer, ByVal AS10 As Integer, ByVal AS11 As Integer, ByVal CLook As ReportTypes.CellRecord, ByRef AS12() As Double)
         Dim inc1 As Integer, i1 As Integer, AS16 As Integer, AS17 As Integer
         Dim GtKOut As ButtonMetrics.RecordState
-        GtKOut.Plan = New String(0, 0) {}
-        GtKOut.Leng = New Single(0) {}
-        GtKOut.[Case] = New Integer(0) {}
-        GtKOut.Widt = New Single(0) {}
-        GtKOut.PrintFlag = 2
-        GtKOut.NumStages = AS11
-        GtKOut.Col = AS9
-        GtKOut.Row = AS9
+        GtKOut.Labels = New String(0, 0) {}
+        GtKOut.Values = New Single(0) {}
+        GtKOut.Indexes = New Integer(0) {}
+        GtKOut.Weights = New Single(0) {}
+        GtKOut.Mode = 2
+        GtKOut.ColumnCount = AS11
+        GtKOut.RowCount = AS9
+        GtKOut.MaxRows = AS9
         Call ButtonMetrics.LoadGridFromString(CStr(CLook.ParagraphValues(0)), GtKOut, False)
         ' AS12 holds stages 1..AS11, and index 0 is unused.
         ReDim AS12(AS11)
@@ -223,7 +223,7 @@ Partial Public NotInheritable Class TwoMeansGS
         For AS16 = 1 To AS11
             Dim col3 As Integer = AS16 + inc1
             Dim AS14 As String
-            AS14 = Trim(GtKOut.Plan(AS17, col3))
+            AS14 = Trim(GtKOut.Labels(AS17, col3))
             ' A blank or non-numeric cell keeps the missing-value marker.
             AS12(AS16) = -1.7E+308
             If Trim(AS14) <> "" Then

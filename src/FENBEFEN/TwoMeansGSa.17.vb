@@ -155,17 +155,17 @@ Partial Public NotInheritable Class TwoMeansGSa
 
     Private Sub LoadStageTable(ByVal Tiu As Integer, ByRef Coef(,) As Double)
         Dim sSpr As ButtonMetrics.RecordState
-        ReDim sSpr.Cells(0, 0)
-        ReDim sSpr.Widths(0)
-        ReDim sSpr.Alignments(0)
-        ReDim sSpr.Spans(0)
+        ReDim sSpr.Labels(0, 0)
+        ReDim sSpr.Weights(0)
+        ReDim sSpr.Indexes(0)
+        ReDim sSpr.Values(0)
         ' Coef uses indices from 1; row 0 and column 0 stay zero.
         ReDim Coef(Tiu, _looks(0).NumStages)
 
         With sSpr
-            .Base = 2
-            .Columns = _looks(0).NumStages
-            .Rows = Tiu
+            .Mode = 2
+            .ColumnCount = _looks(0).NumStages
+            .RowCount = Tiu
             .MaxRows = Tiu
         End With
 
@@ -182,7 +182,7 @@ Partial Public NotInheritable Class TwoMeansGSa
                 ' column.
                 r2 = i + 2
                 c2 = j + 1
-                s = Trim(sSpr.Cells(r2, c2))
+                s = Trim(sSpr.Labels(r2, c2))
                 ' Blank or non-numeric cells keep this large negative value, so callers can tell
                 ' them apart from a real coefficient.
                 Coef(i, j) = -1.7E+308
@@ -196,15 +196,15 @@ Partial Public NotInheritable Class TwoMeansGSa
 
     Private Sub LoadStageRow(ByVal Tiu As Integer, ByVal Stage As Integer, ByVal NumCols As Integer, ByVal LC As ReportTypes.CellRecord, ByRef Coef() As Double)
         Dim sSpr As ButtonMetrics.RecordState
-        ReDim sSpr.Cells(0, 0)
-        ReDim sSpr.Widths(0)
-        ReDim sSpr.Alignments(0)
-        ReDim sSpr.Spans(0)
+        ReDim sSpr.Labels(0, 0)
+        ReDim sSpr.Weights(0)
+        ReDim sSpr.Indexes(0)
+        ReDim sSpr.Values(0)
 
         With sSpr
-            .Base = 2
-            .Columns = NumCols
-            .Rows = Tiu
+            .Mode = 2
+            .ColumnCount = NumCols
+            .RowCount = Tiu
             .MaxRows = Tiu
         End With
 
@@ -222,7 +222,7 @@ Partial Public NotInheritable Class TwoMeansGSa
 
         For i As Integer = 1 To NumCols
             c2 = i + c1
-            s = Trim(sSpr.Cells(r2, c2))
+            s = Trim(sSpr.Labels(r2, c2))
             ' Unparsable or empty cells keep the same large negative value as in LoadStageTable.
             Coef(i) = -1.7E+308
             If Trim(s) = "" Then

@@ -589,6 +589,11 @@ Partial Module ButtonMetrics
         Friend Flags As Integer
         Friend Position As Integer
         Friend VariableNumber As Integer
+        ''' <summary>The panel grid's sheet size, the bounds its entries are clamped to, and the
+        ''' cells kept from the sheet (strOK, up to maxRowOK by maxColOK).</summary>
+        Friend MaxRows, MaxCols, minRows, minCols, NumLoadROC, NumLoadCaps As Integer
+        Friend rowCountOK, colCountOK, maxRowOK, maxColOK As Integer
+        Friend strOK(,) As String
 
     End Structure
 

@@ -445,14 +445,14 @@ Partial Module ButtonMetrics
 
                 ' ReDim without Preserve clears any earlier weights on every call that has a
                 ' non-empty datum.
-                ReDim state.Weights(state.MaxIndex + 1)
+                ReDim state.Weights(state.MaxCols + 1)
 
                 state.RowCount = 0 : state.ColumnCount = 0
 
                 If k4 >= 1 Then state.RowCount = cFile(1)     ' Matrix dimensions
                 If k4 >= 2 Then state.ColumnCount = cFile(2)        ' If Matrix has value, this section may not be here.
 
-                ReDim state.Matrix(state.RowCount, state.ColumnCount)
+                ReDim state.Labels(state.RowCount, state.ColumnCount)
                 If k4 >= 3 And state.ColumnCount > 0 And state.RowCount > 0 Then
                     '
                     '   Form the Variable Range of Matrix
@@ -472,23 +472,23 @@ Partial Module ButtonMetrics
                         If IsNumeric(amatries(idx)) Then
                             ' Numeric cells are normalized through Double, e.g. 1.50 is stored as
                             ' 1.5; other text is kept as it is.
-                            state.Matrix(k2, k1) = CStr(CDbl(amatries(idx)))
+                            state.Labels(k2, k1) = CStr(CDbl(amatries(idx)))
                         Else
-                            state.Matrix(k2, k1) = amatries(idx)
+                            state.Labels(k2, k1) = amatries(idx)
                         End If
                     Next
                 End If
-                ' With matrixOnly set, the pair section is not read and PairCount, PairIndices and
-                ' PairValues keep their earlier contents.
+                ' With matrixOnly set, the pair section is not read and ValueCount, Indexes and
+                ' Values keep their earlier contents.
                 If matrixOnly = False Then      'exclude array grabbing
 
-                    state.PairCount = 0
-                    If k4 >= 4 Then state.PairCount = cFile(4)
+                    state.ValueCount = 0
+                    If k4 >= 4 Then state.ValueCount = cFile(4)
 
-                    ReDim state.PairIndices(state.PairCount)
-                    ReDim state.PairValues(state.PairCount)
+                    ReDim state.Indexes(state.ValueCount)
+                    ReDim state.Values(state.ValueCount)
 
-                    If k4 >= 5 And state.PairCount > 0 Then
+                    If k4 >= 5 And state.ValueCount > 0 Then
                         '
                         '   Form the Variable Range of Matrix
                         '
@@ -500,11 +500,11 @@ Partial Module ButtonMetrics
                         ' pair.
                         For k2 = 1 To k3 Step 2     'putting into VariableRange array
                             k1 = k1 + 1
-                            state.PairIndices(k1) = amatries(k2)
-                            state.PairValues(k1) = amatries(k2 + 1)
+                            state.Indexes(k1) = amatries(k2)
+                            state.Values(k1) = amatries(k2 + 1)
                             ' Each pair's index is used directly as a subscript into Weights, so
-                            ' it must lie between 0 and MaxIndex + 1.
-                            state.Weights(state.PairIndices(k1)) = state.PairValues(k1)
+                            ' it must lie between 0 and MaxCols + 1.
+                            state.Weights(state.Indexes(k1)) = state.Values(k1)
 
                         Next k2
                     End If
@@ -523,7 +523,7 @@ Partial Module ButtonMetrics
                 ' An empty datum resets only the matrix and its dimensions; Weights and pairs are
                 ' not touched.
                 state.RowCount = 0 : state.ColumnCount = 0
-                ReDim state.Matrix(0, 0)
+                ReDim state.Labels(0, 0)
             End If
     
 
@@ -532,7 +532,7 @@ Partial Module ButtonMetrics
             ' and pairs keep whatever was loaded before the failure.
             state.RowCount = 0   'force tovar.sets to NACase
             state.ColumnCount = 0   'force tovar.sets to NACase
-            ReDim state.Matrix(0, 0)
+            ReDim state.Labels(0, 0)
         End Try
 
     End Sub

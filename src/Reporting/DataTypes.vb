@@ -95,5 +95,13 @@ Partial Module DataTypes
         End Sub
     End Class
 
+    ''' <summary>
+    ''' How the panel grids mark their active cell: the standard look, and the looks while a grid
+    ''' has and lacks the focus.
+    ''' </summary>
+    Public ReadOnly FocusRenderer As New FarPoint.Win.Spread.FocusIndicatorRenderer()
+    Public ReadOnly ActiveFocusRenderer As New FarPoint.Win.Spread.FocusIndicatorRenderer()
+    Public ReadOnly InactiveFocusRenderer As New FarPoint.Win.Spread.FocusIndicatorRenderer()
+
 End Module
 End Namespace
