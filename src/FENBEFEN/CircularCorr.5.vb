@@ -58,9 +58,9 @@ Partial Public NotInheritable Class CircularCorr
             _rowValues(2) = ValueFormatter.FormatValue(_groupStats(_groupIndex).Count, StringTable.GetString(5586))
             ' Only the direction and its limits are converted from degrees. The mean length at 66
             ' to 68 is not an angle and is formatted as it is.
-            _rowValues(3) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, _groupStats(_groupIndex).MeanDirection.Value, _roseSettings.DataType), _labelFormat)
-            _rowValues(4) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, _groupStats(_groupIndex).MeanDirection.Lower, _roseSettings.DataType), _labelFormat)
-            _rowValues(5) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, _groupStats(_groupIndex).MeanDirection.Upper, _roseSettings.DataType), _labelFormat)
+            _rowValues(3) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, _groupStats(_groupIndex).DirectionLimits.Value, _roseSettings.DataType), _labelFormat)
+            _rowValues(4) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, _groupStats(_groupIndex).DirectionLimits.Lower, _roseSettings.DataType), _labelFormat)
+            _rowValues(5) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, _groupStats(_groupIndex).DirectionLimits.Upper, _roseSettings.DataType), _labelFormat)
             _rowValues(6) = ValueFormatter.FormatValue(_groupStats(_groupIndex).MeanLength.Value, _labelFormat)
             _rowValues(7) = ValueFormatter.FormatValue(_groupStats(_groupIndex).MeanLength.Lower, _labelFormat)
             _rowValues(8) = ValueFormatter.FormatValue(_groupStats(_groupIndex).MeanLength.Upper, _labelFormat)

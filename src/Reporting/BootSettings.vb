@@ -29,10 +29,12 @@ Partial Module BootSettings
         Public Seed As Integer
         Public T2B As T2BType
         Public Trouble As Integer
+        Public XVals() As Double
 
         Public Function Clone() As Object Implements ICloneable.Clone
             Dim copy As BootType = Me
             If Alpha IsNot Nothing Then copy.Alpha = CType(Alpha.Clone(), Double())
+            If XVals IsNot Nothing Then copy.XVals = CType(XVals.Clone(), Double())
             If Beta IsNot Nothing Then copy.Beta = CType(Beta.Clone(), Double())
             copy.LRB = CType(LRB.Clone(), LRBType)
             copy.MRB = CType(MRB.Clone(), MRBType)

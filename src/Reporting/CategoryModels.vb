@@ -376,13 +376,20 @@ Partial Module CategoryModels
         Dim InModel As String
         Dim Intercept As Integer
         Dim MaxColumnUsed As Integer
+        Dim MaxHold() As Double
         Dim MaxOrder As Integer
+        Dim Mean() As Double
+        Dim MinHold() As Double
         Dim MyType As Integer
+        Dim MuBar As Double
+        Dim N As Integer
         Dim NoInt As Integer
         Dim NumCatVarIdUsed As Integer
         Dim NumCXVars As Integer
         Dim NumFreqs As Integer
+        Dim NumMissing As Integer
         Dim NumNXVars As Integer
+        Dim NumRows As MLCountType
         Dim NumTerms As Integer
         Dim NumTVars As Integer
         Dim NumVars As Integer
@@ -390,6 +397,12 @@ Partial Module CategoryModels
         Dim NumXVars As Integer
         Dim NumYVars As Integer
         Dim OutModel As String
+        Dim SumLogGammaY1 As Double
+        Dim SumT As Double
+        Dim SumWeights As Double
+        Dim SumY As Double
+        Dim SumYLnT As Double
+        Dim SumYLnY As Double
         Dim Terms() As MLTermType
         Dim TName As String
         Dim TPos As Integer
@@ -402,6 +415,9 @@ Partial Module CategoryModels
         Dim XLab() As String
         Dim XLab1() As String
         Dim XLab2() As String
+        Dim XMissing As Integer
+        Dim XObs() As Object
+        Dim Xi() As Integer
         Dim XVars() As Factors.FactorType
         Dim YName As String
         Dim YPos As Integer
@@ -425,6 +441,9 @@ Partial Module CategoryModels
                 Next
             End If
             If FVars IsNot Nothing Then cloned.FVars = CType(FVars.Clone, Factors.FactorType())
+            If MaxHold IsNot Nothing Then cloned.MaxHold = CType(MaxHold.Clone, Double())
+            If Mean IsNot Nothing Then cloned.Mean = CType(Mean.Clone, Double())
+            If MinHold IsNot Nothing Then cloned.MinHold = CType(MinHold.Clone, Double())
             If Terms IsNot Nothing Then
                 cloned.Terms = CType(Terms.Clone, MLTermType())
                 For index As Integer = 0 To Terms.Length - 1
@@ -439,6 +458,8 @@ Partial Module CategoryModels
             If XLab1 IsNot Nothing Then cloned.XLab1 = CType(XLab1.Clone, String())
             If XLab2 IsNot Nothing Then cloned.XLab2 = CType(XLab2.Clone, String())
             If XVars IsNot Nothing Then cloned.XVars = CType(XVars.Clone, Factors.FactorType())
+            If Xi IsNot Nothing Then cloned.Xi = CType(Xi.Clone, Integer())
+            If XObs IsNot Nothing Then cloned.XObs = CType(XObs.Clone, Object())
             If YVars IsNot Nothing Then cloned.YVars = CType(YVars.Clone, Factors.FactorType())
             Return cloned
         End Function
