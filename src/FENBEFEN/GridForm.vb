@@ -50,5 +50,10 @@ Partial Public Class GridForm
         SetBusy(Not arrow)
     End Sub
 
+    ''' <summary>Opens the help index, as Help > Index does.</summary>
+    Friend Sub ShowHelp()
+        Menu_Help_Index.PerformClick()
+    End Sub
+
 End Class
 End Namespace

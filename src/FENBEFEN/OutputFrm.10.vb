@@ -48,17 +48,17 @@ Partial Public Class OutputFrm
     End Sub
 
 
-    Private Sub OnZoomPlusLeave(ByVal d As Object, ByVal e As System.EventArgs)
+    Private Sub OnZoomPlusLeave(ByVal d As Object, ByVal e As System.EventArgs) Handles ExitButton.MouseLeave
         ExitButton.BackgroundImage = DpiScaler.ApplyOpacity(Icons.Zoom_Plus_Gold, 1.0, True)
     End Sub
 
 
-    Private Sub OnZoomPlusEnter(ByVal d As Object, ByVal e As System.EventArgs)
+    Private Sub OnZoomPlusEnter(ByVal d As Object, ByVal e As System.EventArgs) Handles ExitButton.MouseEnter
         ExitButton.BackgroundImage = DpiScaler.ApplyOpacity(Icons.Zoom_Plus_White, 1.0, True)
     End Sub
 
 
-    Private Sub OnZoomPlusUp(ByVal d As Object, ByVal e As System.EventArgs)
+    Private Sub OnZoomPlusUp(ByVal d As Object, ByVal e As System.EventArgs) Handles ExitButton.MouseUp
         ExitButton.BackgroundImage = DpiScaler.ApplyOpacity(Icons.Zoom_Plus_Gold, 1.0, True)
         'Stop Running Timer if Active
         StopWatch.Stop()
@@ -70,7 +70,7 @@ Partial Public Class OutputFrm
     ''' This handler does not return until the button is released. The loop pumps messages so that
     ''' OnZoomPlusUp can run and clear TimeFlag, and RunZoomInSteps adds auto-repeat.
     ''' </summary>
-    Private Sub OnZoomPlusDown(ByVal d As Object, ByVal e As System.EventArgs)
+    Private Sub OnZoomPlusDown(ByVal d As Object, ByVal e As System.EventArgs) Handles ExitButton.MouseDown
         TimeFlag = True
         ExitButton.BackgroundImage = DpiScaler.ApplyOpacity(Icons.Zoom_Plus_Red, 1.0, True)
         'Increase Zoom and change ZoomTrackBar
@@ -107,17 +107,17 @@ Partial Public Class OutputFrm
     End Sub
 
 
-    Private Sub OnZoomMinusLeave(ByVal d As Object, ByVal e As System.EventArgs)
+    Private Sub OnZoomMinusLeave(ByVal d As Object, ByVal e As System.EventArgs) Handles HelpButton.MouseLeave
         HelpButton.BackgroundImage = DpiScaler.ApplyOpacity(Icons.Zoom_Minus_Gold, 1.0, True)
     End Sub
 
 
-    Private Sub OnZoomMinusEnter(ByVal d As Object, ByVal e As System.EventArgs)
+    Private Sub OnZoomMinusEnter(ByVal d As Object, ByVal e As System.EventArgs) Handles HelpButton.MouseEnter
         HelpButton.BackgroundImage = DpiScaler.ApplyOpacity(Icons.Zoom_Minus_White, 1.0, True)
     End Sub
 
 
-    Private Sub OnZoomMinusUp(ByVal d As Object, ByVal e As System.EventArgs)
+    Private Sub OnZoomMinusUp(ByVal d As Object, ByVal e As System.EventArgs) Handles HelpButton.MouseUp
         HelpButton.BackgroundImage = DpiScaler.ApplyOpacity(Icons.Zoom_Minus_Gold, 1.0, True)
         'Stop Running Timer if Active
         StopWatch.Stop()
@@ -128,7 +128,7 @@ Partial Public Class OutputFrm
     ''' <summary>
     ''' Same press-and-hold pattern as OnZoomPlusDown, with OnZoomMinusUp ending the loop.
     ''' </summary>
-    Private Sub OnZoomMinusDown(ByVal d As Object, ByVal e As System.EventArgs)
+    Private Sub OnZoomMinusDown(ByVal d As Object, ByVal e As System.EventArgs) Handles HelpButton.MouseDown
         TimeFlag = True
         HelpButton.BackgroundImage = DpiScaler.ApplyOpacity(Icons.Zoom_Minus_Red, 1.0, True)
         'Decrease Zoom and change ZoomTrackBar
@@ -169,19 +169,19 @@ Partial Public Class OutputFrm
     ''' Enter applies the typed value. UpdateZoom is True, so ApplyPageFitZoom parses the combo
     ''' text.
     ''' </summary>
-    Private Sub OnZoomComboKeyPress(ByVal d As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub OnZoomComboKeyPress(ByVal d As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles FormatComboBox.KeyPress
         If e.KeyChar = ChrW(13) Then
             SetPageFitState(_PageFit.Normal, True)
         End If
     End Sub
 
 
-    Private Sub OnZoomComboLeave(ByVal d As Object, ByVal e As System.EventArgs)
+    Private Sub OnZoomComboLeave(ByVal d As Object, ByVal e As System.EventArgs) Handles FormatComboBox.Leave
         If FormatComboBox.Focused Then SetPageFitState(_PageFit.Normal, True)
     End Sub
 
 
-    Private Sub OnZoomTrackChanged(ByVal d As Object, ByVal e As System.EventArgs)
+    Private Sub OnZoomTrackChanged(ByVal d As Object, ByVal e As System.EventArgs) Handles ZoomTrackBar.ValueChanged
         ' Changes made while the slider lacks focus, such as the writes from UpdateZoomControls,
         ' are ignored here so they don't trigger a second zoom. Unlike the buttons, the result
         ' here is not rounded to 10.
@@ -485,7 +485,7 @@ Partial Public Class OutputFrm
     End Sub
 
 
-    Private Sub OnTreeMouseDown(ByVal d As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub OnTreeMouseDown(ByVal d As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles NavigationTree.MouseDown
         'Context Menu Restore or Print Option
         PageContextMenu.Close()
         ' Any open menu is closed first, and only the right button goes on. Selecting the node
@@ -511,7 +511,7 @@ Partial Public Class OutputFrm
     End Sub
 
 
-    Private Sub OnTreeAfterSelect(ByVal d As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs)
+    Private Sub OnTreeAfterSelect(ByVal d As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles NavigationTree.AfterSelect
         Dim SetFocus As Boolean = Me.textControl1.Focus()
         ' Only mouse selections move the caret. Setting SelectedNode in code, as OnTreeMouseDown
         ' does, does not report ByMouse.

@@ -209,15 +209,15 @@ Partial Public NotInheritable Class OutputFrm
     ''' Each tick handler does its work once and switches its timer off, so the timer runs again
     ''' only when restarted.
     ''' </summary>
-    Private Sub OnTargetCheckTick(ByVal d5 As Object, ByVal e5 As System.EventArgs)
+    Private Sub OnTargetCheckTick(ByVal d5 As Object, ByVal e5 As System.EventArgs) Handles RefreshTimer.Tick
         TreeView_Init()
         RefreshTimer.Enabled = False
     End Sub
-    Private Sub OnScrollStopped(ByVal d6 As Object, ByVal e6 As System.EventArgs)
+    Private Sub OnScrollStopped(ByVal d6 As Object, ByVal e6 As System.EventArgs) Handles RefreshTimer2.Tick
         VerticalScrollEvents()
         RefreshTimer2.Enabled = False
     End Sub
-    Private Sub OnInputPositionStopped(ByVal d7 As Object, ByVal e7 As System.EventArgs)
+    Private Sub OnInputPositionStopped(ByVal d7 As Object, ByVal e7 As System.EventArgs) Handles AutoSaveTimer.Tick
         InputPositionEvents()
         AutoSaveTimer.Enabled = False
     End Sub

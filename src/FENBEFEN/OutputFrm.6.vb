@@ -286,7 +286,7 @@ Partial Public NotInheritable Class OutputFrm
         AddHandler Menu_Help_OutputHelp.Click, AddressOf OnHelpMenuItemClick
     End Sub
 
-    Private Sub OnRecentMenuOpening(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnRecentMenuOpening(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExportMenuItem2.DropDownOpening
         ' The recent-files target must be set before InitRecentFiles uses it.
         _fileHandler.RecentFilesMenuItem = ExportMenuItem2
         _fileHandler.InitRecentFiles()

@@ -13,7 +13,7 @@ Partial Public NotInheritable Class OutputFrm
 
 #Region " File Menu "
 
-    Private Sub OnFileMenuClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OnFileMenuClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem121.Click, BookmarkMenuItem.Click, MenuItem47.Click, OpenInNewWindowMenuItem.Click, FifthMenuItem.Click, SixthMenuItem.Click, SaveItem.Click, PrintItem.Click, CopyItem.Click, ExitItem.Click, CloseItem.Click, MenuItem163.Click, MenuItem175.Click, OpenItem.Click, MenuItem211.Click, ExitMenuItem.Click
 
         ' Processes pending messages before the chosen command runs.
         System.Windows.Forms.Application.DoEvents()
@@ -309,7 +309,7 @@ Partial Public NotInheritable Class OutputFrm
         GetFirstMenuItem().Checked = Not (ZoomInButton.Enabled)
 
     End Sub
-    Private Sub NavigateMenuItemClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub NavigateMenuItemClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitMenuItem2.Click, UpdateItem.Click, PrintMenuItem.Click, CheckItem.Click, AboutItem.Click, ContactItem.Click, SaveMenuItem.Click, OpenMenuItem.Click, FirstMenuItem.Click, ExportMenuItem.Click, ImportMenuItem.Click, ThirdMenuItem.Click, FourthMenuItem.Click
 
 
         Select Case CType(sender, System.Windows.Forms.ToolStripMenuItem).Name
@@ -385,7 +385,7 @@ Partial Public NotInheritable Class OutputFrm
 
     End Sub
 
-    Private Sub ZoomItemClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ZoomItemClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles WindowMenu.Click, Zoom50MenuItem.Click, Zoom75MenuItem.Click, Zoom100MenuItem.Click, Zoom125MenuItem.Click, Zoom150MenuItem.Click, Zoom200MenuItem.Click
 
         ' The menu text, minus the trimmed characters, must parse as an integer; otherwise CType
         ' raises an exception.

@@ -10,7 +10,7 @@ Partial Public NotInheritable Class OutputFrm
 
 #Region "Edit Menu Click Event Handlers"
 
-    Private Sub OnEditMenuClick(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnEditMenuClick(ByVal sender As Object, ByVal e As EventArgs) Handles UndoItem.Click, MenuItem69.Click, RedoItem.Click, MenuItem72.Click, MenuItem57.Click, SecondMenuItem.Click, CutItem.Click, CutMenuItem.Click, PasteItem.Click, CopyMenuItem.Click, SelectAllItem.Click, PasteMenuItem.Click, MenuItem35.Click, MenuItem87.Click, FindItem.Click, MenuItem92.Click, ReplaceItem.Click, MenuItem104.Click, PrintPreviewMenuItem.Click, MenuItem113.Click, OptionsItem.Click, MenuItem122.Click, HelpItem.Click, MenuItem132.Click
 
         ' Each case matches either of two menu items by Name, so item names must be unique across
         ' both menus.

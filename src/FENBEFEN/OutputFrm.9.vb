@@ -111,7 +111,7 @@ Partial Public NotInheritable Class OutputFrm
 
    End Sub
 
-   Private Sub OnToolbarButtonClick(ByVal pSender As Object, ByVal pEventArgs As EventArgs)
+   Private Sub OnToolbarButtonClick(ByVal pSender As Object, ByVal pEventArgs As EventArgs) Handles ApplyButton.Click, CancelButton.Click, ClearButton.Click, SaveButton.Click, PrintButton.Click, CopyButton.Click, RefreshButton.Click, OutputHelpButton.Click, PurchaseButton.Click, ShortcutButton.Click, BrowseButton.Click, NextButton.Click, ResetButton.Click, PreviewButton.Click, OkButton.Click, BackButton.Click, SettingsButton.Click, ZoomInButton.Click, NextPageButton.Click, PrevPageButton.Click, Button.Click, FirstButton.Click, SecondButton.Click
 
       ' CType throws if the sender is not a Button. The first Case whose Name matches wins, so
       ' buttons need distinct names.

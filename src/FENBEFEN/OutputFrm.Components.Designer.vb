@@ -72,6 +72,9 @@ Partial Public NotInheritable Class OutputFrm
     Friend WithEvents FirstButton As RENLEVO1.ButtonOrange
     Friend WithEvents FirstMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents FirstPanel As RENLEVO1.PanelNC
+    ''' <summary>The panel under the report text, docked to fill behind it when the report is reset.</summary>
+    Friend WithEvents SecondPanel As RENLEVO1.PanelNC
+    Public WithEvents Menu_Help_ReleaseNotes As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents FourthMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents FourthPanel As RENLEVO1.PanelNC
     Friend WithEvents MenuItem104 As System.Windows.Forms.ToolStripMenuItem
@@ -119,6 +122,19 @@ Partial Public NotInheritable Class OutputFrm
 
     Friend Function GetFirstPanel() As RENLEVO1.PanelNC
         Return FirstPanel
+    End Function
+
+    Friend Function GetSecondPanel() As RENLEVO1.PanelNC
+        Return SecondPanel
+    End Function
+
+    ''' <summary>The tree of the report's targets (its sections and tables).</summary>
+    Friend Function GetTreeView() As System.Windows.Forms.TreeView
+        Return NavigationTree
+    End Function
+
+    Friend Function GetTargetsTreeView() As System.Windows.Forms.TreeView
+        Return NavigationTree
     End Function
 
     Friend Function GetFourthMenuItem() As System.Windows.Forms.ToolStripMenuItem
@@ -314,6 +330,7 @@ Partial Public NotInheritable Class OutputFrm
         Me.ToolStripMenuItem4 = New System.Windows.Forms.ToolStripSeparator()
         Me.Menu_Help_LicenseKey = New System.Windows.Forms.ToolStripMenuItem()
         Me.Menu_Help_Updates = New System.Windows.Forms.ToolStripMenuItem()
+        Me.Menu_Help_ReleaseNotes = New System.Windows.Forms.ToolStripMenuItem()
         Me.Menu_Window = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripMenuItem5 = New System.Windows.Forms.ToolStripSeparator()
         Me.Menu_Window_Separator2 = New System.Windows.Forms.ToolStripSeparator()
@@ -1719,6 +1736,7 @@ Partial Public NotInheritable Class OutputFrm
         Me.Button = New RENLEVO1.ButtonOrange()
         Me.FirstButton = New RENLEVO1.ButtonOrange()
         Me.FirstPanel = New RENLEVO1.PanelNC()
+        Me.SecondPanel = New RENLEVO1.PanelNC()
         Me.FourthPanel = New RENLEVO1.PanelNC()
         Me.SecondButton = New RENLEVO1.ButtonOrange()
         Me.ThirdLabel = New RENLEVO1.LabelNC()
@@ -2046,7 +2064,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'Menu_Help
         '
-        Me.Menu_Help.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_Help_MoreHelp, Me.Menu_Help_Support, Me.Menu_Help_Citation, Me.Menu_Help_About, Me.ToolStripMenuItem4, Me.Menu_Help_LicenseKey, Me.Menu_Help_Updates, Me.Menu_Help_ContactUs, Me.ToolStripMenuItem2, Me.ToolStripMenuItem6, Me.Menu_Help_Videos_OutputWindow, Me.Menu_Help_Videos_GettingStarted, Me.Menu_Help_Videos_AllVideos, Me.Menu_Help_GettingStartedWindow, Me.Menu_Help_DemoVideo, Me.Menu_Help_FeaturesVideo, Me.toolStripSeparator47, Me.toolStripMenuItem3, Me.menuHelpVideosOutputWindow, Me.menuHelpVideosGettingStarted, Me.toolStripSeparator49, Me.menuHelpVideosAllVideos, Me.menuHelpGettingStartedWindow, Me.Menu_Help_OutputHelp, Me.Menu_Help_PurchaseInfo})
+        Me.Menu_Help.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_Help_MoreHelp, Me.Menu_Help_Support, Me.Menu_Help_Citation, Me.Menu_Help_About, Me.ToolStripMenuItem4, Me.Menu_Help_LicenseKey, Me.Menu_Help_Updates, Me.Menu_Help_ReleaseNotes, Me.Menu_Help_ContactUs, Me.ToolStripMenuItem2, Me.ToolStripMenuItem6, Me.Menu_Help_Videos_OutputWindow, Me.Menu_Help_Videos_GettingStarted, Me.Menu_Help_Videos_AllVideos, Me.Menu_Help_GettingStartedWindow, Me.Menu_Help_DemoVideo, Me.Menu_Help_FeaturesVideo, Me.toolStripSeparator47, Me.toolStripMenuItem3, Me.menuHelpVideosOutputWindow, Me.menuHelpVideosGettingStarted, Me.toolStripSeparator49, Me.menuHelpVideosAllVideos, Me.menuHelpGettingStartedWindow, Me.Menu_Help_OutputHelp, Me.Menu_Help_PurchaseInfo})
         Me.Menu_Help.Name = "Menu_Help"
         Me.Menu_Help.Text = "Help"
         '
@@ -2098,6 +2116,8 @@ Partial Public NotInheritable Class OutputFrm
         '
         Me.Menu_Help_Updates.Name = "Menu_Help_Updates"
         Me.Menu_Help_Updates.Text = "Updates"
+        Me.Menu_Help_ReleaseNotes.Name = "Menu_Help_ReleaseNotes"
+        Me.Menu_Help_ReleaseNotes.Text = "Release Notes"
         '
         'Menu_Window
         '
@@ -8815,6 +8835,8 @@ Partial Public NotInheritable Class OutputFrm
         Me.ContentSplitter.Panel2.Controls.Add(Me.textControl1)
         Me.ContentSplitter.Panel2.Controls.Add(Me.RulerBar)
         Me.ContentSplitter.Panel2.Controls.Add(Me.MainPanel)
+        Me.ContentSplitter.Panel2.Controls.Add(Me.SecondPanel)
+        Me.SecondPanel.Name = "SecondPanel"
         '
         'saveButton
         '

@@ -126,7 +126,7 @@ Partial Public NotInheritable Class PassForm
 
                 Else
 
-                    FillColumn(j, .Entries(j).Title, .Entries(j).ProcList, RowCount, MaxRows, colLabel)
+                    FillColumn(j, .Entries(j).Title, .Entries(j).Destination, RowCount, MaxRows, colLabel)
 
                 End If
             Next j
@@ -167,7 +167,7 @@ Partial Public NotInheritable Class PassForm
 
         With _outputState.Children(3)
             Col = NumColumns - 1
-            FillColumn(Col, StringTable.GetString(199037), .Entries(2).ProcList, RowCount, MaxRows, colLabel)
+            FillColumn(Col, StringTable.GetString(199037), .Entries(2).Destination, RowCount, MaxRows, colLabel)
         End With
 
         ' There are two extra slots for the added entries. THeader(0) is left as Nothing, so it
@@ -207,7 +207,7 @@ NextI:  Next i
             ' Both lists are joined with the same separator FillColumn splits on, so they merge
             ' into one list. For example, ids "3" and "7" become "3", separator, "7", which gives
             ' two procedures.
-            FillColumn(NumColumns, StringTable.GetString(351889), .Entries(1).ProcList & StringTable.GetString(37148) & .Entries(3).ProcList, RowCount, MaxRows, colLabel)
+            FillColumn(NumColumns, StringTable.GetString(351889), .Entries(1).Destination & StringTable.GetString(37148) & .Entries(3).Destination, RowCount, MaxRows, colLabel)
         End With
 
         ReDim THeader(RowCount)

@@ -177,13 +177,13 @@ Partial Public NotInheritable Class PassForm
         ' Cat2 (its item), Cat3.
         For i = 1 To _outputState.Depth
             With _outputState.Children(i)
-                AddTopNode(CInt(.Position), .Name, TopNode)
+                AddTopNode(CInt(.Position), .Title, TopNode)
                 For j = 1 To .Index
                     NodeNum = NodeNum + 1
-                    AddChildNode(1, NodeNum, .Entries(j).Name, TopNode, ChildNode)
-                    For m = 1 To .Entries(j).ItemCount
+                    AddChildNode(1, NodeNum, .Entries(j).Title, TopNode, ChildNode)
+                    For m = 1 To .Entries(j).Depth
                         NodeNum = NodeNum + 1
-                        AddChildNode(2, NodeNum, .Entries(j).Items(m).Name, TopNode, ChildNode)
+                        AddChildNode(2, NodeNum, .Entries(j).Links(m).Title, TopNode, ChildNode)
                     Next
                 Next
             End With

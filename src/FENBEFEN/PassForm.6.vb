@@ -27,14 +27,14 @@ Partial Public NotInheritable Class PassForm
                 End If
                 ' The entry node gets ProcNumber 0. Its child nodes follow it directly, numbered
                 ' from 1.
-                FillNode(_categoryRules(Cnt), _outputState.Children(I).Description & StringTable.GetString(352346) & _outputState.Children(I).Entries(J).Description, I, J, 0, _outputState.Children(I).Entries(J).Location, False)
-                For K = 1 To _outputState.Children(I).Entries(J).NumberNodes
+                FillNode(_categoryRules(Cnt), _outputState.Children(I).Title & StringTable.GetString(352346) & _outputState.Children(I).Entries(J).Title, I, J, 0, _outputState.Children(I).Entries(J).Destination, False)
+                For K = 1 To _outputState.Children(I).Entries(J).Depth
                     Cnt += 1
                     If Cnt > X Then
                         X += 100
                         ReDim Preserve _categoryRules(X)
                     End If
-                    FillNode(_categoryRules(Cnt), _outputState.Children(I).Description & StringTable.GetString(352346) & _outputState.Children(I).Entries(J).Description & StringTable.GetString(352346) & _outputState.Children(I).Entries(J).Child(K).Description, I, J, K, _outputState.Children(I).Entries(J).Child(K).Location, False)
+                    FillNode(_categoryRules(Cnt), _outputState.Children(I).Title & StringTable.GetString(352346) & _outputState.Children(I).Entries(J).Title & StringTable.GetString(352346) & _outputState.Children(I).Entries(J).Links(K).Title, I, J, K, _outputState.Children(I).Entries(J).Links(K).Destination, False)
                 Next K
             Next J
         Next I

@@ -58,6 +58,10 @@ Partial Friend NotInheritable Class DocumentWindows
         Return MainForm
     End Function
 
+    Public Function GetDocumentView() As FENBEFEN.GridForm
+        Return MainForm
+    End Function
+
     Public Function GetCurrent() As FENBEFEN.GridForm
         Return MainForm
     End Function
