@@ -234,6 +234,32 @@ Partial Public NotInheritable Class Prop2Inference2014
         mat(2, 4) = Reporting.StringTable.GetString(340187) & Reporting.ValueFormatter.FormatValue(myProportion_1, Profile.ProportionFormat)
     End Sub
 
+    ''' <summary>
+    ''' Writes one report for each break group of the current column and row variables, from the
+    ''' group's two-by-two table: its rows are the two samples compared, its columns the counted
+    ''' outcome and the other one.
+    ''' </summary>
+    Private Sub RunAnalysis()
+        Dim counts(,) As Double = Nothing
+        Dim rowNames() As String = Nothing
+        Dim colNames() As String = Nothing
+        For group As Integer = 1 To _crossTab.Bp(1).NumBreaks
+            Reporting.SummaryStatistics.CountCrossTable(_crossTab.Bp(1), _crossTab.Break, _crossTab.ColVar, _crossTab.RowVar, _crossTab.BreakRows, group, counts, rowNames, colNames)
+            If _crossTab.Bp(1).NumBreakVars > 0 Then _heModel.Ptt.Line2b = _crossTab.BreakLabels(group)
+            With Profile.InputRecord
+                .Count1 = counts(1, 1)
+                .Other1 = counts(1, 2)
+                .Count2 = counts(2, 1)
+                .Other2 = counts(2, 2)
+                .Total1 = .Count1 + .Other1
+                .Total2 = .Count2 + .Other2
+                .GrandTotal = .Total1 + .Total2
+            End With
+            Call BuildReport()
+            If _crossTab.ErrorFlag <> 0 Then Exit Sub
+        Next group
+    End Sub
+
 #End Region
 
 End Class

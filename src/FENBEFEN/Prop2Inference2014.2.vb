@@ -237,7 +237,7 @@ Namespace FENBEFEN
 
                             Call ProgressReporter.DoEvents2()
 
-                            Call SummaryStatistics.InitializeBreaks(_crossTab.Bp(1), _crossTab.Break, _crossTab.BreakValues, _crossTab.BreakCounts, _crossTab.BreakLabels, _crossTab.BreakRows, _panelForm)
+                            Call SummaryStatistics.ComputeBreakSummary(_crossTab.Bp(1), _crossTab.Break, _crossTab.BreakValues, _crossTab.BreakCounts, _crossTab.BreakLabels, _crossTab.BreakRows, _panelForm)
 
                             ' For example, 4 breaks give an output width of 10.
                             ReportSettings.PageLayout.OutputWidth = _crossTab.Bp(1).NumBreaks + 6

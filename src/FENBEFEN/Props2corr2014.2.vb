@@ -204,5 +204,33 @@ L3:
         Cursor.Current = Cursors.Default
         MsgBox(_crossTab.FormError, MsgBoxStyle.OkOnly)
     End Sub
+
+    ''' <summary>
+    ''' Writes one report for each break group of the current pair of variables, from the group's
+    ''' two-by-two table of paired responses: rows the row variable's two values, columns the
+    ''' column variable's.
+    ''' </summary>
+    Private Sub CalculateCrossTab()
+        Dim counts(,) As Double = Nothing
+        Dim rowNames() As String = Nothing
+        Dim colNames() As String = Nothing
+        _calcState.RowTitle = _crossTab.RowVarString
+        _calcState.ColumnTitle = _crossTab.ColVarString
+        For group As Integer = 1 To _crossTab.Bp(1).NumBreaks
+            SummaryStatistics.CountCrossTable(_crossTab.Bp(1), _crossTab.Break, _crossTab.ColVar, _crossTab.RowVar, _crossTab.BreakRows, group, counts, rowNames, colNames)
+            If _crossTab.Bp(1).NumBreakVars > 0 Then _document.Ptt.Line2b = _crossTab.BreakLabels(group)
+            With _calcState.InputRecord
+                .Count11 = counts(1, 1)
+                .Count12 = counts(1, 2)
+                .Count21 = counts(2, 1)
+                .Count22 = counts(2, 2)
+                .Row1Total = .Count11 + .Count12
+                .Row2Total = .Count21 + .Count22
+                .Total = .Row1Total + .Row2Total
+            End With
+            LoadReport()
+            If _crossTab.ErrorFlag <> 0 Then Exit Sub
+        Next group
+    End Sub
 End Class
 End Namespace

@@ -583,6 +583,7 @@ Partial Friend NotInheritable Class SectionVariable
     ''' </summary>
     <Serializable()> Public Structure P2IntervalType
         Dim Lower As Double
+        Dim SE As Double
         Dim Upper As Double
         Dim Value As Double
     End Structure
@@ -591,6 +592,9 @@ Partial Friend NotInheritable Class SectionVariable
     ''' State of the exact score interval search for two proportions.
     ''' </summary>
     <Serializable()> Public Structure P2ScoreType
+        ''' <summary>Whether the search runs, the largest total count it runs for, and the
+        ''' factor its step shrinks by.</summary>
+        Dim Active As Integer
         Dim Alpha As Double
         Dim CI As P2IntervalType
         Dim Delta As Double
@@ -601,6 +605,7 @@ Partial Friend NotInheritable Class SectionVariable
         Dim LPi2 As Double
         Dim LQi1 As Double
         Dim LQi2 As Double
+        Dim MaxN As Double
         Dim NFlag As Integer
         Dim NumBins As Integer
         Dim NumSteps As Integer
@@ -610,6 +615,7 @@ Partial Friend NotInheritable Class SectionVariable
         Dim Pi1 As Double
         Dim Pi2 As Double
         Dim Ratio As Double
+        Dim Reduct As Double
         Dim RSum As Double
         Dim T As P2TableType
         Dim TType As Integer

@@ -622,6 +622,155 @@ Module SummaryStatistics
 
     End Sub
 #End Region
+#Region " Break groups "
+    ''' <summary>
+    ''' Sorts the rows the filter allows into break groups, one for each combination of the break
+    ''' variables' values (breaks(1 To bp.NumBreakVars)) in the order first met; with no break
+    ''' variables every row is in group 1. rows(i) is the group of row i, 0 when one of its break
+    ''' values or its frequency (bp.Freq) is missing or the frequency is not positive. counts(g) is
+    ''' the total frequency of group g and levels(k, g) its value of break variable k.
+    ''' bp.NumBreaks is the number of groups.
+    ''' </summary>
+    Private Sub FindBreakGroups(ByRef bp As ReportTypes.BreakParmType, ByRef breaks() As Factors.FactorType, ByRef levels(,) As Object, ByRef counts() As Double, ByRef rows() As Integer, ByVal panel As FENBEFEN.PanelFrm)
+        Dim rowCount As Integer = CellWriter.GetCount()
+        Dim groups As New List(Of String)
+        Dim found As New List(Of Object())
+        Dim weight As Double
+        ReDim rows(rowCount)
+        ReDim counts(0)
+        For i As Integer = 1 To rowCount
+            If i Mod 1000 = 0 Then
+                ProgressReporter.DoEvents2()
+                NoteWriter.AppendText(panel.RichTextBox_Notes, "Working on Record #" & CStr(i))
+            End If
+            If Not FilterEngine.IsRowAllowed(i) OrElse Not ReadWeight(bp, i, weight) Then Continue For
+            Dim rowValues(bp.NumBreakVars) As Object
+            Dim key As String = ""
+            Dim missing As Boolean = False
+            For k As Integer = 1 To bp.NumBreakVars
+                Dim v As DataTypes.ValueType = breaks(k).Var
+                v.Row = i
+                rowValues(k) = CellWriter.GetVal(v)
+                If v.IsMissing Then missing = True : Exit For
+                key &= ChrW(1) & CStr(rowValues(k))
+            Next
+            If missing Then Continue For
+            Dim g As Integer = groups.IndexOf(key) + 1
+            If g = 0 Then
+                groups.Add(key)
+                found.Add(rowValues)
+                g = groups.Count
+                ReDim Preserve counts(g)
+            End If
+            rows(i) = g
+            counts(g) += weight
+        Next
+        bp.NumBreaks = groups.Count
+        ReDim levels(Math.Max(bp.NumBreakVars, 1), Math.Max(groups.Count, 1))
+        For g As Integer = 1 To groups.Count
+            For k As Integer = 1 To bp.NumBreakVars
+                levels(k, g) = found(g - 1)(k)
+            Next
+        Next
+    End Sub
+
+    ''' <summary>The frequency of row i (1 without a frequency variable); False when it is missing or not positive.</summary>
+    Private Function ReadWeight(ByRef bp As ReportTypes.BreakParmType, ByVal i As Integer, ByRef weight As Double) As Boolean
+        weight = 1
+        If bp.Freq.VarNo <= 0 Then Return True
+        Dim f As DataTypes.ValueType = bp.Freq
+        f.Row = i
+        Dim value As Object = CellWriter.GetVal(f)
+        If f.IsMissing OrElse Not IsNumeric(value) Then Return False
+        weight = CDbl(value)
+        Return weight > 0
+    End Function
+
+    ''' <summary>
+    ''' The break groups as the two-by-two tables read them: values(g) the group's break values
+    ''' and labels(g) its title, each variable named as bp.VariableNames asks. See FindBreakGroups.
+    ''' </summary>
+    Public Sub ComputeBreakSummary(ByRef bp As ReportTypes.BreakParmType, ByRef breaks() As Factors.FactorType, ByRef values() As String, ByRef counts() As Double, ByRef labels() As String, ByRef rows() As Integer, ByVal panel As FENBEFEN.PanelFrm)
+        Dim levels(,) As Object = Nothing
+        FindBreakGroups(bp, breaks, levels, counts, rows, panel)
+        ReDim values(bp.NumBreaks)
+        ReDim labels(bp.NumBreaks)
+        For g As Integer = 1 To bp.NumBreaks
+            For k As Integer = 1 To bp.NumBreakVars
+                Dim separator As String = If(k > 1, ", ", "")
+                values(g) &= separator & CStr(levels(k, g))
+                labels(g) &= separator & CellWriter.ComputeLimit(bp.VariableNames, 0, 0, breaks(k).Var.VarNo) & " = " & CStr(levels(k, g))
+            Next
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The break groups as the summary tables read them: levels(k, g) group g's value of break
+    ''' variable k and labels(k, g) that value named with its variable. See FindBreakGroups.
+    ''' </summary>
+    Public Sub BuildBreakGroups(ByRef bp As ReportTypes.BreakParmType, ByRef breaks() As Factors.FactorType, ByRef levels(,) As Object, ByRef counts() As Double, ByRef labels(,) As Object, ByRef rows() As Integer, ByVal panel As FENBEFEN.PanelFrm)
+        FindBreakGroups(bp, breaks, levels, counts, rows, panel)
+        ReDim labels(Math.Max(bp.NumBreakVars, 1), Math.Max(bp.NumBreaks, 1))
+        For g As Integer = 1 To bp.NumBreaks
+            For k As Integer = 1 To bp.NumBreakVars
+                labels(k, g) = CellWriter.ComputeLimit(bp.VariableNames, 0, 0, breaks(k).Var.VarNo) & " = " & CStr(levels(k, g))
+            Next
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The two-by-two table of break group group: counts(r, c) is the total frequency of the
+    ''' group's rows whose row variable (breaks(rowVar)) has its r-th smallest value and whose
+    ''' column variable (breaks(colVar)) its c-th; rowNames and colNames hold those values. Rows
+    ''' with other values or a missing one are left out.
+    ''' </summary>
+    Public Sub CountCrossTable(ByRef bp As ReportTypes.BreakParmType, ByRef breaks() As Factors.FactorType, ByVal colVar As Integer, ByVal rowVar As Integer, ByRef rows() As Integer, ByVal group As Integer, ByRef counts(,) As Double, ByRef rowNames() As String, ByRef colNames() As String)
+        Dim cases As New List(Of Object())
+        Dim weight As Double
+        For i As Integer = 1 To UBound(rows)
+            If rows(i) <> group OrElse Not ReadWeight(bp, i, weight) Then Continue For
+            Dim r As DataTypes.ValueType = breaks(rowVar).Var
+            Dim c As DataTypes.ValueType = breaks(colVar).Var
+            r.Row = i
+            c.Row = i
+            Dim rowValue As Object = CellWriter.GetVal(r)
+            Dim colValue As Object = CellWriter.GetVal(c)
+            If Not r.IsMissing AndAlso Not c.IsMissing Then cases.Add(New Object() {rowValue, colValue, weight})
+        Next
+        Dim rowLevels As List(Of Object) = SortedLevels(cases, 0)
+        Dim colLevels As List(Of Object) = SortedLevels(cases, 1)
+        ReDim counts(2, 2)
+        ReDim rowNames(2)
+        ReDim colNames(2)
+        For k As Integer = 1 To 2
+            If k <= rowLevels.Count Then rowNames(k) = CStr(rowLevels(k - 1))
+            If k <= colLevels.Count Then colNames(k) = CStr(colLevels(k - 1))
+        Next
+        For Each item As Object() In cases
+            Dim rowIndex As Integer = rowLevels.FindIndex(Function(v) CompareLevels(v, item(0)) = 0) + 1
+            Dim colIndex As Integer = colLevels.FindIndex(Function(v) CompareLevels(v, item(1)) = 0) + 1
+            If rowIndex <= 2 AndAlso colIndex <= 2 Then counts(rowIndex, colIndex) += CDbl(item(2))
+        Next
+    End Sub
+
+    Private Function SortedLevels(ByVal cases As List(Of Object()), ByVal position As Integer) As List(Of Object)
+        Dim levels As New List(Of Object)
+        For Each item As Object() In cases
+            If Not levels.Exists(Function(v) CompareLevels(v, item(position)) = 0) Then levels.Add(item(position))
+        Next
+        levels.Sort(AddressOf CompareLevels)
+        Return levels
+    End Function
+
+    ''' <summary>Numbers in numeric order before text, text in alphabetical order.</summary>
+    Private Function CompareLevels(ByVal a As Object, ByVal b As Object) As Integer
+        Dim aNumber As Boolean = IsNumeric(a)
+        Dim bNumber As Boolean = IsNumeric(b)
+        If aNumber AndAlso bNumber Then Return CDbl(a).CompareTo(CDbl(b))
+        If aNumber <> bNumber Then Return If(aNumber, -1, 1)
+        Return String.Compare(CStr(a), CStr(b), StringComparison.OrdinalIgnoreCase)
+    End Function
+#End Region
 End Module
 
 End Namespace

@@ -11,7 +11,7 @@ Partial Friend NotInheritable Class Tables
     ''' </summary>
     <Serializable()> Public Structure CrossTab22Type
         Dim Bp() As ReportTypes.BreakParmType
-        Dim Break() As Integer
+        Dim Break() As Factors.FactorType
         Dim BreakCounts() As Double
         Dim BreakLabels() As String
         Dim BreakRows() As Integer
