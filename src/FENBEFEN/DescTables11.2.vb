@@ -30,7 +30,7 @@ Partial Public NotInheritable Class DescTables11
             Panel = Form
             ReportPrinter.InitializeRuler(HeData.TitleRuler)
             PrintExtra.Procedure = 1
-            Context.ResetLayout()
+            Context.AllocateBuffers()
             I = 0
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
             ReportSettings.RulerCounter = 0
@@ -114,28 +114,28 @@ Partial Public NotInheritable Class DescTables11
                 StringTable.GetString(463406), StringTable.GetString(463413), StringTable.GetString(413761), _
                 StringTable.GetString(463422), StringTable.GetString(463429), StringTable.GetString(463446)}
 
-            ButtonMetrics.ParseSelectionFlags(CStr(Records(129).ParagraphValues(0)), Records(129).ItemCount, LastRow, Context.ItemFlags, positions)
-            ArraySorter.SortIndices(0, LastRow, positions, Context.ItemOrder)
-            ReDim Context.ItemNames(LastRow)
-            Context.SelectedCount = 0
+            ButtonMetrics.ParseSelectionFlags(CStr(Records(129).ParagraphValues(0)), Records(129).ItemCount, LastRow, Context.Assignments, positions)
+            ArraySorter.SortIndices(0, LastRow, positions, Context.Sizes)
+            ReDim Context.Labels(LastRow)
+            Context.Iterations = 0
 
             For itemIndex = 1 To LastRow
                 ' A Precision of 0 selects the RowNames set. Any other value selects ColumnNames.
                 If Precision = 0 Then
-                    Context.ItemNames(itemIndex) = RowNames(itemIndex)
+                    Context.Labels(itemIndex) = RowNames(itemIndex)
                 Else
-                    Context.ItemNames(itemIndex) = ColumnNames(itemIndex)
+                    Context.Labels(itemIndex) = ColumnNames(itemIndex)
                 End If
                 ' Only a flag of exactly 1 counts as selected. It is stored as -1 from here on.
-                Select Case Context.ItemFlags(itemIndex)
+                Select Case Context.Assignments(itemIndex)
                     Case 1
-                        Context.ItemFlags(itemIndex) = -Context.ItemFlags(itemIndex)
-                        Context.SelectedCount = Context.SelectedCount + 1
+                        Context.Assignments(itemIndex) = -Context.Assignments(itemIndex)
+                        Context.Iterations = Context.Iterations + 1
                 End Select
             Next itemIndex
 
             ' At least one item must be selected before any layout work is done.
-            If Context.SelectedCount < 1 Then
+            If Context.Iterations < 1 Then
                 Title = StringTable.GetString(1003148)
                 GoTo ErrorHandler
             End If

@@ -64,11 +64,11 @@ Partial Public NotInheritable Class GeoRegCode
 			MaxLogLike = -1.7E+308
 			For NumActiveXsStart = RSum.Model.Intercept + 1 To RSum.SSMaxVars
 				_bestTerm = 0
-				Reporting.LogLinearModelHelpers.BuildActiveSet(RSum.Model, _currentModel.IXD, RSum.Status, _activeXsBase)
+				Reporting.LogLinearModelHelpers.CollectDfVariables(RSum.Model, _currentModel.IXD, RSum.Status, _activeXsBase)
 				Dim LastRestore, itempcount As Integer
 				LastRestore = 0
 				For kvarin = 1 + RSum.Model.Intercept To RSum.Model.NumTerms
-					If Reporting.LogLinearModelHelpers.CanAddTerm(kvarin, RSum.Hierarchical, RSum.Model, RSum.Status) = 1 Then
+					If Reporting.LogLinearModelHelpers.IsTermReadyToAdd(kvarin, RSum.Hierarchical, RSum.Model, RSum.Status) = 1 Then
 						xol = _activeXsBase
 						' This clears the columns the previous candidate wrote past _activeXsBase.
 						' A narrower candidate would otherwise keep stale column indexes.
@@ -151,13 +151,13 @@ Partial Public NotInheritable Class GeoRegCode
 						' log-likelihood is kept, and the Do loop repeats until a full pass
 						' accepts none.
 						For Var_Worst = RSum.Model.Intercept + 1 To RSum.Model.NumTerms
-							If Reporting.LogLinearModelHelpers.CanAddX(Var_Worst, RSum.Hierarchical, RSum.Model, RSum.Status) = 1 Then
+							If Reporting.LogLinearModelHelpers.IsTermSplittable(Var_Worst, RSum.Hierarchical, RSum.Model, RSum.Status) = 1 Then
 								KBestVarOut = 0
 								RSum.Status(Var_Worst) = 0
 								For kvarout = RSum.Model.Intercept + 1 To RSum.Model.NumTerms
-									If Reporting.LogLinearModelHelpers.CanAddTerm(kvarout, RSum.Hierarchical, RSum.Model, RSum.Status) = 1 And kvarout <> Var_Worst Then
+									If Reporting.LogLinearModelHelpers.IsTermReadyToAdd(kvarout, RSum.Hierarchical, RSum.Model, RSum.Status) = 1 And kvarout <> Var_Worst Then
 										RSum.Status(kvarout) = 1
-										Reporting.LogLinearModelHelpers.BuildActiveSet(RSum.Model, _currentModel.IXD, RSum.Status, _activeXsBase)
+										Reporting.LogLinearModelHelpers.CollectDfVariables(RSum.Model, _currentModel.IXD, RSum.Status, _activeXsBase)
 										_currentModel.NumActiveXs = _activeXsBase
 										FitNewtonRaphson(RSum, _currentModel, _observations, _panelForm)
 										If MaxLogLike < _currentModel.LogLike Then

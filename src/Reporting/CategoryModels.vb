@@ -948,7 +948,7 @@ Partial Module CategoryModels
         Dim Denominator2 As Integer
         Dim Design As DesignInputType
         Dim df As Double
-        Dim DifferenceInterval As Double
+        Dim DifferenceInterval As SectionVariable.P2IntervalType
         Dim DiffFormat As String
         Dim DiffLimit1 As ConfidenceLimits.ConLimType
         Dim DiffLimit2 As ConfidenceLimits.ConLimType

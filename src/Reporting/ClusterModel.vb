@@ -312,6 +312,8 @@ Module ClusterModel
         Dim Labels() As String
         Dim Sizes() As Integer
         Dim Seed As Integer
+        ''' <summary>Indent of the title lines, in half steps.</summary>
+        Dim TitleIndent As Integer
         ''' <summary>
         ''' The buffers are fixed sizes no matter what RowCount or ColumnCount hold. Weights has 3
         ''' elements and the other arrays have 23 (0 To 22). Calling this again clears anything
