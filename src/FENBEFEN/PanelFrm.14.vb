@@ -431,23 +431,23 @@ Partial Public NotInheritable Class PanelFrm
 						' which uses j. A design outside 1 to 9 leaves AlternativeHypo as it was.
 						Select Case .GSSetup.SPL.GSParms.GSDesign
 							Case 1
-								.GSSetup.SPL.GSParms.AlternativeHypo = j
+								.GSSetup.SPL.GSParms.GSDirection = j
 							Case 2
-								.GSSetup.SPL.GSParms.AlternativeHypo = 0
+								.GSSetup.SPL.GSParms.GSDirection = 0
 							Case 3
-								.GSSetup.SPL.GSParms.AlternativeHypo = m
+								.GSSetup.SPL.GSParms.GSDirection = m
 							Case 4
-								.GSSetup.SPL.GSParms.AlternativeHypo = j
+								.GSSetup.SPL.GSParms.GSDirection = j
 							Case 5
-								.GSSetup.SPL.GSParms.AlternativeHypo = 0
+								.GSSetup.SPL.GSParms.GSDirection = 0
 							Case 6
-								.GSSetup.SPL.GSParms.AlternativeHypo = m
+								.GSSetup.SPL.GSParms.GSDirection = m
 							Case 7
-								.GSSetup.SPL.GSParms.AlternativeHypo = j
+								.GSSetup.SPL.GSParms.GSDirection = j
 							Case 8
-								.GSSetup.SPL.GSParms.AlternativeHypo = 0
+								.GSSetup.SPL.GSParms.GSDirection = 0
 							Case 9
-								.GSSetup.SPL.GSParms.AlternativeHypo = m
+								.GSSetup.SPL.GSParms.GSDirection = m
 						End Select
 					End With
 					

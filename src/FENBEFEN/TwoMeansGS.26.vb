@@ -180,16 +180,16 @@ Partial Public NotInheritable Class TwoMeansGS
             Call InitializeStageSums()
             ' The bootstrap gets copies of the stats and of the sorted values, not the original
             ' order.
-            If .T(0).RunOptions.Active <> 0 Then
-                .T(0).SampleStats = .M1
-                ReDim .T(0).X1Values(.M1.N)
+            If .T(0).Boot.Active <> 0 Then
+                .T(0).SA = .M1
+                ReDim .T(0).Values1(.M1.N)
                 For Height = 1 To .M1.N
-                    .T(0).X1Values(Height) = .X1(Height)
+                    .T(0).Values1(Height) = .X1(Height)
                 Next
-                .T(0).SecondSampleStats = .M2
-                ReDim .T(0).X2Values(.M2.N)
+                .T(0).SB = .M2
+                ReDim .T(0).Values2(.M2.N)
                 For Height = 1 To .M2.N
-                    .T(0).X2Values(Height) = .X2(Height)
+                    .T(0).Values2(Height) = .X2(Height)
                 Next
                 Call HypothesisTests.RunBootstrapAlternate(.T(0), _panel)
             End If

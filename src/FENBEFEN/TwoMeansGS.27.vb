@@ -9,12 +9,12 @@ Partial Public NotInheritable Class TwoMeansGS
 
         ' Three histograms are drawn for the difference and each group mean, with the same plot
         ' templates and the same Nb.
-        If _looks(CurrentIndex).T(0).RunOptions.Active <> 0 Then
+        If _looks(CurrentIndex).T(0).Boot.Active <> 0 Then
             Reporting.PlotRenderer.CreateHistogram("", PlotTemplates(44).ParagraphValues(0),
                        CInt(PlotTemplates(45).ParagraphValues(0)), PlotTemplates(44).IntValue,
                        ExtraPageCount, Notes,
-                       _looks(CurrentIndex).T(0).RunOptions.Nb,
-                       _looks(CurrentIndex).T(0).RunOptions.T2B.Diff.X,
+                       _looks(CurrentIndex).T(0).Boot.Nb,
+                       _looks(CurrentIndex).T(0).Boot.T2B.Diff.X,
                        Reporting.StringTable.GetString(39112),
                        Reporting.StringTable.GetString(1121316),
                        _panel)
@@ -22,8 +22,8 @@ Partial Public NotInheritable Class TwoMeansGS
             Reporting.PlotRenderer.CreateHistogram("", PlotTemplates(44).ParagraphValues(0),
                        CInt(PlotTemplates(45).ParagraphValues(0)), PlotTemplates(44).IntValue,
                        ExtraPageCount, Notes,
-                       _looks(CurrentIndex).T(0).RunOptions.Nb,
-                       _looks(CurrentIndex).T(0).RunOptions.T2B.M1.X,
+                       _looks(CurrentIndex).T(0).Boot.Nb,
+                       _looks(CurrentIndex).T(0).Boot.T2B.M1.X,
                        Reporting.StringTable.GetString(39112),
                        Reporting.StringTable.GetString(1315939),
                        _panel)
@@ -31,8 +31,8 @@ Partial Public NotInheritable Class TwoMeansGS
             Reporting.PlotRenderer.CreateHistogram("", PlotTemplates(44).ParagraphValues(0),
                        CInt(PlotTemplates(45).ParagraphValues(0)), PlotTemplates(44).IntValue,
                        ExtraPageCount, Notes,
-                       _looks(CurrentIndex).T(0).RunOptions.Nb,
-                       _looks(CurrentIndex).T(0).RunOptions.T2B.M2.X,
+                       _looks(CurrentIndex).T(0).Boot.Nb,
+                       _looks(CurrentIndex).T(0).Boot.T2B.M2.X,
                        Reporting.StringTable.GetString(39112),
                        Reporting.StringTable.GetString(1315994),
                        _panel)
@@ -42,8 +42,8 @@ Partial Public NotInheritable Class TwoMeansGS
     Private Sub BuildGraph()
         ' AlphaCount is never below 6, even when fewer levels are set, so the layout and the
         ' page-break checks assume at least six rows. The tables below still get the real NAlphas.
-        If _looks(CurrentIndex).T(0).RunOptions.NAlphas >= 6 Then
-            AlphaCount = _looks(CurrentIndex).T(0).RunOptions.NAlphas
+        If _looks(CurrentIndex).T(0).Boot.NAlphas >= 6 Then
+            AlphaCount = _looks(CurrentIndex).T(0).Boot.NAlphas
         Else
             AlphaCount = 6
         End If
@@ -81,8 +81,8 @@ Partial Public NotInheritable Class TwoMeansGS
         ' The difference table comes first, then the mean of each group. All three share one pair
         ' of group labels, the alpha list and ResultCode.
         Reporting.HypothesisTests.WriteDetailTable(Reporting.StringTable.GetString(808044), FirstLabel, SecondLabel,
-                                            _looks(CurrentIndex).T(0).RunOptions.T2B.Diff, _looks(CurrentIndex).T(0).RunOptions.NAlphas,
-                                            _looks(CurrentIndex).T(0).RunOptions.Alpha, ResultCode, _report)
+                                            _looks(CurrentIndex).T(0).Boot.T2B.Diff, _looks(CurrentIndex).T(0).Boot.NAlphas,
+                                            _looks(CurrentIndex).T(0).Boot.Alpha, ResultCode, _report)
 
         ' Each table is treated as needing AlphaCount lines. For example, with AlphaCount 6,
         ' CurrentPage 50 and PageLimit 54, the sum is 56, which is over 54, so the mean table
@@ -111,8 +111,8 @@ Partial Public NotInheritable Class TwoMeansGS
             Reporting.ReportPrinter.ApplyFormatting(_report, 0, 0)
         End If
         Reporting.HypothesisTests.WriteDetailTable(Reporting.StringTable.GetString(1316049), FirstLabel, SecondLabel,
-                                            _looks(CurrentIndex).T(0).RunOptions.T2B.M1, _looks(CurrentIndex).T(0).RunOptions.NAlphas,
-                                            _looks(CurrentIndex).T(0).RunOptions.Alpha, ResultCode, _report)
+                                            _looks(CurrentIndex).T(0).Boot.T2B.M1, _looks(CurrentIndex).T(0).Boot.NAlphas,
+                                            _looks(CurrentIndex).T(0).Boot.Alpha, ResultCode, _report)
         ' The same break check runs before the second group's table, using the page position left
         ' after the previous table.
         If AlphaCount + Reporting.ReportSettings.PageLayout.CurrentPage > Reporting.ReportSettings.PageLayout.PageLimit Then
@@ -136,8 +136,8 @@ Partial Public NotInheritable Class TwoMeansGS
             Reporting.ReportPrinter.ApplyFormatting(_report, 0, 0)
         End If
         Reporting.HypothesisTests.WriteDetailTable(Reporting.StringTable.GetString(1316062), FirstLabel, SecondLabel,
-                                            _looks(CurrentIndex).T(0).RunOptions.T2B.M2, _looks(CurrentIndex).T(0).RunOptions.NAlphas,
-                                            _looks(CurrentIndex).T(0).RunOptions.Alpha, ResultCode, _report)
+                                            _looks(CurrentIndex).T(0).Boot.T2B.M2, _looks(CurrentIndex).T(0).Boot.NAlphas,
+                                            _looks(CurrentIndex).T(0).Boot.Alpha, ResultCode, _report)
         ' This check runs after the last table, so a break here leaves fresh headers above the
         ' summary line.
         If AlphaCount + Reporting.ReportSettings.PageLayout.CurrentPage > Reporting.ReportSettings.PageLayout.PageLimit Then
@@ -164,7 +164,7 @@ Partial Public NotInheritable Class TwoMeansGS
         Reporting.ReportPrinter.WriteBlankLine(_report)
 
         ' A CL_Type of 0 picks one method label, and any other value picks the other.
-        If _looks(CurrentIndex).T(0).RunOptions.CL_Type = 0 Then
+        If _looks(CurrentIndex).T(0).Boot.CL_Type = 0 Then
             TypeLabel = Reporting.StringTable.GetString(147311)
         Else
             TypeLabel = Reporting.StringTable.GetString(928832)
@@ -172,7 +172,7 @@ Partial Public NotInheritable Class TwoMeansGS
 
         ' The summary names the interval method and the number of resamples Nb. Both are cleared
         ' after writing.
-        Summary = Reporting.StringTable.GetString(1316075) & TypeLabel & Reporting.StringTable.GetString(928943) & _looks(CurrentIndex).T(0).RunOptions.Nb & Reporting.StringTable.GetString(198807)
+        Summary = Reporting.StringTable.GetString(1316075) & TypeLabel & Reporting.StringTable.GetString(928943) & _looks(CurrentIndex).T(0).Boot.Nb & Reporting.StringTable.GetString(198807)
         Reporting.ReportPrinter.WriteCells(Summary, 0, _report)
 
         Summary = ""

@@ -196,16 +196,16 @@ Partial Public NotInheritable Class TwoMeansGSa
                 ComputeBoundaries2()
                 ' The bootstrap gets its own copies of the sorted data. _lastRow3 is a field, so
                 ' its last value stays after these loops.
-                If .T(0).RunOptions.Active <> 0.0# Then
-                    .T(0).SampleStats = .M1
-                    ReDim .T(0).AX1(CInt(.M1.N))
+                If .T(0).Boot.Active <> 0.0# Then
+                    .T(0).SA = .M1
+                    ReDim .T(0).Values1(CInt(.M1.N))
                     For _lastRow3 = 1 To CInt(.M1.N)
-                        .T(0).AX1(_lastRow3) = .X1(_lastRow3)
+                        .T(0).Values1(_lastRow3) = .X1(_lastRow3)
                     Next _lastRow3
-                    .T(0).SecondSampleStats = .M2
-                    ReDim .T(0).AX2(CInt(.M2.N))
+                    .T(0).SB = .M2
+                    ReDim .T(0).Values2(CInt(.M2.N))
                     For _lastRow3 = 1 To CInt(.M2.N)
-                        .T(0).AX2(_lastRow3) = .X2(_lastRow3)
+                        .T(0).Values2(_lastRow3) = .X2(_lastRow3)
                     Next _lastRow3
                     Call HypothesisTests.RunBootstrapAlternate(.T(0), _panel)
                 End If

@@ -20,12 +20,12 @@ Partial Public NotInheritable Class TwoMeansGSa
 		' Reset so the check after this call only sees sections added on this pass.
 		_sectionCount = 0
 		
-		If _looks(_currentIndex).T(0).RunOptions.Active <> 0 Then
+		If _looks(_currentIndex).T(0).Boot.Active <> 0 Then
 			' All three plots share the same chart source elements 44 and 45 and bin count Nb.
 			' Only the sample series and the title string change.
-			Reporting.PlotRenderer.CreateHistogram("", _chartElements(44).ParagraphValues(0), CInt(_chartElements(45).ParagraphValues(0)), _chartElements(44).ItemIndex, _sectionCount, _sectionBuffer, _looks(_currentIndex).T(0).RunOptions.Nb, _looks(_currentIndex).T(0).RunOptions.T2B.Diff.X, Reporting.StringTable.GetString(39112), Reporting.StringTable.GetString(1121316), _panel)
-			Reporting.PlotRenderer.CreateHistogram("", _chartElements(44).ParagraphValues(0), CInt(_chartElements(45).ParagraphValues(0)), _chartElements(44).ItemIndex, _sectionCount, _sectionBuffer, _looks(_currentIndex).T(0).RunOptions.Nb, _looks(_currentIndex).T(0).RunOptions.T2B.M1.X, Reporting.StringTable.GetString(39112), Reporting.StringTable.GetString(1315939), _panel)
-			Reporting.PlotRenderer.CreateHistogram("", _chartElements(44).ParagraphValues(0), CInt(_chartElements(45).ParagraphValues(0)), _chartElements(44).ItemIndex, _sectionCount, _sectionBuffer, _looks(_currentIndex).T(0).RunOptions.Nb, _looks(_currentIndex).T(0).RunOptions.T2B.M2.X, Reporting.StringTable.GetString(39112), Reporting.StringTable.GetString(1315994), _panel)
+			Reporting.PlotRenderer.CreateHistogram("", _chartElements(44).ParagraphValues(0), CInt(_chartElements(45).ParagraphValues(0)), _chartElements(44).ItemIndex, _sectionCount, _sectionBuffer, _looks(_currentIndex).T(0).Boot.Nb, _looks(_currentIndex).T(0).Boot.T2B.Diff.X, Reporting.StringTable.GetString(39112), Reporting.StringTable.GetString(1121316), _panel)
+			Reporting.PlotRenderer.CreateHistogram("", _chartElements(44).ParagraphValues(0), CInt(_chartElements(45).ParagraphValues(0)), _chartElements(44).ItemIndex, _sectionCount, _sectionBuffer, _looks(_currentIndex).T(0).Boot.Nb, _looks(_currentIndex).T(0).Boot.T2B.M1.X, Reporting.StringTable.GetString(39112), Reporting.StringTable.GetString(1315939), _panel)
+			Reporting.PlotRenderer.CreateHistogram("", _chartElements(44).ParagraphValues(0), CInt(_chartElements(45).ParagraphValues(0)), _chartElements(44).ItemIndex, _sectionCount, _sectionBuffer, _looks(_currentIndex).T(0).Boot.Nb, _looks(_currentIndex).T(0).Boot.T2B.M2.X, Reporting.StringTable.GetString(39112), Reporting.StringTable.GetString(1315994), _panel)
 		End If
 	End Sub
 	
@@ -39,10 +39,10 @@ Partial Public NotInheritable Class TwoMeansGSa
 		' At least six alpha columns are reserved, so a run with fewer levels still gets the full
 		' width. For example, 3 levels give 4 + 6*4 = 28, and 8 levels give 36. Only the width and
 		' the page-break test use this floor. The tables themselves receive the raw NAlphas.
-		If _looks(_currentIndex).T(0).RunOptions.NAlphas < 6 Then
+		If _looks(_currentIndex).T(0).Boot.NAlphas < 6 Then
 			_alphaCount = 6
 		Else
-			_alphaCount = _looks(_currentIndex).T(0).RunOptions.NAlphas
+			_alphaCount = _looks(_currentIndex).T(0).Boot.NAlphas
 		End If
 		Reporting.ReportSettings.PageLayout.OutputWidth = 4 + _alphaCount * 4
 		Reporting.ReportPrinter.AddSectionEntry(57, 57, SectionIndex, _sectionLists)
@@ -64,7 +64,7 @@ Partial Public NotInheritable Class TwoMeansGSa
 		_firstLabel = Reporting.StringTable.GetString(562005)
 		_caption = Reporting.StringTable.GetString(561996)
 		C = Reporting.StringTable.GetString(808044)
-		Reporting.HypothesisTests.WriteDetailTable(C, _firstLabel, _caption, _looks(_currentIndex).T(0).RunOptions.T2B.Diff, _looks(_currentIndex).T(0).RunOptions.NAlphas, _looks(_currentIndex).T(0).RunOptions.Alpha, _resultCode, _report)
+		Reporting.HypothesisTests.WriteDetailTable(C, _firstLabel, _caption, _looks(_currentIndex).T(0).Boot.T2B.Diff, _looks(_currentIndex).T(0).Boot.NAlphas, _looks(_currentIndex).T(0).Boot.Alpha, _resultCode, _report)
 		
 		' _alphaCount serves as the room the next table needs. If it would run past PageLimit, a
 		' new page starts. The continuation title 858569 replaces the section title, and the same
@@ -86,7 +86,7 @@ Partial Public NotInheritable Class TwoMeansGSa
 		' The blocks below keep the same order as the histograms: difference, then the first mean,
 		' then the second.
 		C = Reporting.StringTable.GetString(1316049)
-		Reporting.HypothesisTests.WriteDetailTable(C, _firstLabel, _caption, _looks(_currentIndex).T(0).RunOptions.T2B.M1, _looks(_currentIndex).T(0).RunOptions.NAlphas, _looks(_currentIndex).T(0).RunOptions.Alpha, _resultCode, _report)
+		Reporting.HypothesisTests.WriteDetailTable(C, _firstLabel, _caption, _looks(_currentIndex).T(0).Boot.T2B.M1, _looks(_currentIndex).T(0).Boot.NAlphas, _looks(_currentIndex).T(0).Boot.Alpha, _resultCode, _report)
 		
 		If Reporting.ReportSettings.PageLayout.CurrentPage + _alphaCount > Reporting.ReportSettings.PageLayout.PageLimit Then
 			_report.TitleRuler = _rulers(6)
@@ -103,7 +103,7 @@ Partial Public NotInheritable Class TwoMeansGSa
 		End If
 		
 		C = Reporting.StringTable.GetString(1316062)
-		Reporting.HypothesisTests.WriteDetailTable(C, _firstLabel, _caption, _looks(_currentIndex).T(0).RunOptions.T2B.M2, _looks(_currentIndex).T(0).RunOptions.NAlphas, _looks(_currentIndex).T(0).RunOptions.Alpha, _resultCode, _report)
+		Reporting.HypothesisTests.WriteDetailTable(C, _firstLabel, _caption, _looks(_currentIndex).T(0).Boot.T2B.M2, _looks(_currentIndex).T(0).Boot.NAlphas, _looks(_currentIndex).T(0).Boot.Alpha, _resultCode, _report)
 		' This break is taken after the last table, so the note below can start a fresh page with
 		' headers.
 		If Reporting.ReportSettings.PageLayout.CurrentPage + _alphaCount > Reporting.ReportSettings.PageLayout.PageLimit Then
@@ -123,13 +123,13 @@ Partial Public NotInheritable Class TwoMeansGSa
 		Reporting.ReportPrinter.WriteBlankLine(_report)
 		
 		' CL_Type 0 selects one interval-method wording, and any other value selects the other.
-		If _looks(_currentIndex).T(0).RunOptions.CL_Type = 0 Then
+		If _looks(_currentIndex).T(0).Boot.CL_Type = 0 Then
 			_logPath = Reporting.StringTable.GetString(147311)
 		Else
 			_logPath = Reporting.StringTable.GetString(928832)
 		End If
 		' The note joins the method wording with the bootstrap sample count Nb.
-		_headerText = Reporting.StringTable.GetString(1316075) & _logPath & Reporting.StringTable.GetString(928943) & CStr(_looks(_currentIndex).T(0).RunOptions.Nb) & Reporting.StringTable.GetString(198807)
+		_headerText = Reporting.StringTable.GetString(1316075) & _logPath & Reporting.StringTable.GetString(928943) & CStr(_looks(_currentIndex).T(0).Boot.Nb) & Reporting.StringTable.GetString(198807)
 		Reporting.ReportPrinter.WriteCells(_headerText, 0, _report)
 		' These fields hold text only while the note is built, and they are emptied once it is
 		' written.

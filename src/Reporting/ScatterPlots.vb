@@ -385,6 +385,8 @@ Partial Module ScatterPlots
         Dim GSDesign As Double
         Dim GSDirection As Double
         Dim GSPlotType As Integer
+        ''' <summary>Whether overlapping efficacy and futility bounds are kept as solved.</summary>
+        Dim KeepOverlapped As Integer
         Dim LineUpDown() As Integer
         Dim OrigLabel() As String
 
@@ -1520,6 +1522,7 @@ Partial Module ScatterPlots
         Dim ShowNoInt As Double
         Dim ShowRadiusPct As Integer
         Dim VariableLabels As Integer
+        Dim XErrorInputType As FENBEFEN.Enums._UserErrorInputType
         Dim XGridValues As String
         Dim YErrorInputType As FENBEFEN.Enums._UserErrorInputType
         Dim ZType As Integer
