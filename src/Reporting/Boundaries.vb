@@ -119,6 +119,17 @@ Partial Module Boundaries
         Dim TotSpentInc() As Double
         Dim TotSpentPctCum() As Double
         Dim TotSpentPctInc() As Double
+
+        Friend Function Clone() As GSBoundType
+            Dim copy As GSBoundType = Me
+            copy.HiBndZ = CopyOf(HiBndZ) : copy.HiSpentCum = CopyOf(HiSpentCum) : copy.HiSpentInc = CopyOf(HiSpentInc)
+            copy.HiSpentPctCum = CopyOf(HiSpentPctCum) : copy.HiSpentPctInc = CopyOf(HiSpentPctInc)
+            copy.LoBndZ = CopyOf(LoBndZ) : copy.LoSpentCum = CopyOf(LoSpentCum) : copy.LoSpentInc = CopyOf(LoSpentInc)
+            copy.LoSpentPctCum = CopyOf(LoSpentPctCum) : copy.LoSpentPctInc = CopyOf(LoSpentPctInc)
+            copy.NominalLevel = CopyOf(NominalLevel) : copy.TotSpentCum = CopyOf(TotSpentCum) : copy.TotSpentInc = CopyOf(TotSpentInc)
+            copy.TotSpentPctCum = CopyOf(TotSpentPctCum) : copy.TotSpentPctInc = CopyOf(TotSpentPctInc)
+            Return copy
+        End Function
     End Structure
 
     ''' <summary>
@@ -131,6 +142,12 @@ Partial Module Boundaries
         Dim EffBndLow() As Double
         Dim EffBndUp() As Double
         Dim PowerSpend() As Double
+
+        Friend Function Clone() As GSDeltaType
+            Dim copy As GSDeltaType = Me
+            copy.AlphaNom = CopyOf(AlphaNom) : copy.EffBndLow = CopyOf(EffBndLow) : copy.EffBndUp = CopyOf(EffBndUp) : copy.PowerSpend = CopyOf(PowerSpend)
+            Return copy
+        End Function
     End Structure
 
     ''' <summary>
@@ -146,7 +163,7 @@ Partial Module Boundaries
     ''' One look (stage) of a two-means group sequential design: the data seen so far, the tests
     ''' on it and the boundaries. Look 0 holds the design settings.
     ''' </summary>
-    <Serializable()> Structure LookType
+    <Serializable()> Structure LookType : Implements ICloneable
         Dim Action As Integer
         Dim AlternativeHypo As Integer
         Dim AlternativeHypoHold As Integer
@@ -203,6 +220,8 @@ Partial Module Boundaries
         Dim PValueU As Double
         Dim RTest As SectionVariable.T2Type
         Dim SDdiff As Double
+        ''' <summary>1 for a one-sided design, 2 for a two-sided one.</summary>
+        Dim Sides As Double
         Dim Sig1K() As Double
         Dim Sig1KIn() As String
         Dim Sig1Stg() As Double
@@ -224,7 +243,33 @@ Partial Module Boundaries
         Dim X1() As Double
         Dim X2() As Double
         Dim Z As Double
+
+        ''' <summary>A copy that shares no array with this look, so the bound solvers can work on it alone.</summary>
+        Friend Function Clone() As Object Implements ICloneable.Clone
+            Dim copy As LookType = Me
+            copy.BE = BE.Clone() : copy.BFE = BFE.Clone() : copy.BFH = BFH.Clone() : copy.BH = BH.Clone()
+            If Del IsNot Nothing Then
+                copy.Del = CType(Del.Clone(), GSDeltaType())
+                For i As Integer = 0 To Del.Length - 1
+                    copy.Del(i) = Del(i).Clone()
+                Next
+            End If
+            copy.CPwr = CopyOf(CPwr) : copy.DeltaCI = CopyOf(DeltaCI) : copy.FinalN1 = CopyOf(FinalN1) : copy.FinalN2 = CopyOf(FinalN2)
+            copy.InfoMaxVal = CopyOf(InfoMaxVal) : copy.InfoPropsAct = CopyOf(InfoPropsAct) : copy.InfoVal = CopyOf(InfoVal)
+            copy.Look1 = CopyOf(Look1) : copy.Look2 = CopyOf(Look2) : copy.N1 = CopyOf(N1) : copy.N1In = CopyOf(N1In)
+            copy.N2 = CopyOf(N2) : copy.N2In = CopyOf(N2In) : copy.Nobs = CopyOf(Nobs)
+            copy.Sig1K = CopyOf(Sig1K) : copy.Sig1KIn = CopyOf(Sig1KIn) : copy.Sig1Stg = CopyOf(Sig1Stg) : copy.Sig1StgIn = CopyOf(Sig1StgIn)
+            copy.Sig2K = CopyOf(Sig2K) : copy.Sig2KIn = CopyOf(Sig2KIn) : copy.Sig2Stg = CopyOf(Sig2Stg) : copy.Sig2StgIn = CopyOf(Sig2StgIn)
+            copy.T = CopyOf(T) : copy.X1 = CopyOf(X1) : copy.X2 = CopyOf(X2)
+            Return copy
+        End Function
     End Structure
+
+    ''' <summary>A copy of the array (Nothing stays Nothing).</summary>
+    Private Function CopyOf(Of T)(ByVal values() As T) As T()
+        If values Is Nothing Then Return Nothing
+        Return CType(values.Clone(), T())
+    End Function
 
     <Serializable()> Structure MannWhitneytype
         Dim Diff0 As Double
