@@ -288,10 +288,10 @@ Partial Public NotInheritable Class DescTables11
             ReportSettings.PageLayout.PageBreakFlag = 0
 
             If Extras(1) > 0 Then
-                ComputeColumnRanges(Extras(1), ColumnStart, SecondaryFactors, Panel)
+                BreakVariableLoader.ComputeVariableRanges(Extras(1), ColumnStart, SecondaryFactors, Panel)
             End If
             If Extras(2) > 0 Then
-                ComputeColumnRanges(Extras(2), SectionIndex, TertiaryFactors, Panel)
+                BreakVariableLoader.ComputeVariableRanges(Extras(2), SectionIndex, TertiaryFactors, Panel)
             End If
 
             ' NumVars holds only the break count while the groups are built. It is recomputed
