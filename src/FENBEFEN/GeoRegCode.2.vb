@@ -263,7 +263,7 @@ Partial Public NotInheritable Class GeoRegCode
 
         Select Case GeoRegSum.Model.MaxOrder
         Case 0, 1, 2, 3, 4
-            Reporting.ModelCreator.CreateAllXIterateModels(GeoRegSum.Model)
+            Reporting.ModelInitializer.InitializeModel(GeoRegSum.Model)
         Case Else
             GeoRegSum.Model.InModel = CStr(_termArray(148).ParagraphValues(0))
             GeoRegSum.Model.MaxOrder = CInt(Reporting.MathHelper.SafeVal(_termArray(128).ParagraphValues(0)))
