@@ -32,15 +32,15 @@ Namespace Reporting
             ' turn on the caption. Any other code disables contrasts.
             Select Case _bandItems(4).ParagraphValues(0)
                 Case 1
-                    _dataSet.ContrastType = 1 : _dataSet.ContrastCaption = 1
+                    _dataSet.ContrastType = 1 : _dataSet.modelSubtype = 1
                 Case 2
-                    _dataSet.ContrastType = 2 : _dataSet.ContrastCaption = 1
+                    _dataSet.ContrastType = 2 : _dataSet.modelSubtype = 1
                 Case 3
-                    _dataSet.ContrastType = 1 : _dataSet.ContrastCaption = 0
+                    _dataSet.ContrastType = 1 : _dataSet.modelSubtype = 0
                 Case 4
-                    _dataSet.ContrastType = 2 : _dataSet.ContrastCaption = 0
+                    _dataSet.ContrastType = 2 : _dataSet.modelSubtype = 0
                 Case Else
-                    _dataSet.ContrastType = 0 : _dataSet.ContrastCaption = 0
+                    _dataSet.ContrastType = 0 : _dataSet.modelSubtype = 0
             End Select
 
             _dataSet.ManualOverride = CInt(MathHelper.ReadDouble(_bandItems(125).ParagraphValues(0)))
@@ -166,8 +166,8 @@ Namespace Reporting
                 GoTo WarningTooFewFactors
             End If
 
-            ReDim _dataSet.ReportData.VariableLabels(_dataSet.TotalFactors)
-            _dataSet.ReportData.VariableLabels(0) = StringTable.GetString(387269)
+            ReDim _dataSet.ReportData.VLab(_dataSet.TotalFactors)
+            _dataSet.ReportData.VLab(0) = StringTable.GetString(387269)
             CellWriter.PrepareFactor(_dataSet.ReportData.Vars(_dataSet.ResponseIndex))
 
             For _precisionDigits = 1 To _dataSet.CovariateCount
@@ -177,7 +177,7 @@ Namespace Reporting
             ReDim _valueItems(_dataSet.TotalFactors)
             _sampleStart = 0
             For _precisionDigits = 1 To _dataSet.TotalFactors
-                _dataSet.ReportData.VariableLabels(_precisionDigits) =
+                _dataSet.ReportData.VLab(_precisionDigits) =
                 ColumnWriter.FormatFactor(_dataSet.ReportData.Vars(_precisionDigits), HeaderLevels, 0)
 
                 _valueItems(_precisionDigits) = _dataSet.ReportData.Vars(_precisionDigits).Var.Clone
