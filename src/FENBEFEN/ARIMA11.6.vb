@@ -211,7 +211,7 @@ Partial Public NotInheritable Class ARIMA11
                 Next Position
                 Reporting.ReportPrinter.ApplyTabStops(_rulers(7), ReportWriterRange)
                 Reporting.ReportPrinter.WriteCells(Reporting.StringTable.GetString(908445), 0, Reporting.StringTable.GetString(812395), 0, "", 0, ReportWriterRange)
-                Reporting.ReportPrinter.Invoke(Reporting.StringTable.GetString(808514), 0, Reporting.StringTable.GetString(812414), 0, Reporting.StringTable.GetString(812435), 0, _extraValues(1), 0, _extraValues(2), 0, _extraValues(3), 0, _extraValues(4), 0, ReportWriterRange)
+                Reporting.ReportPrinter.WriteRow(Reporting.StringTable.GetString(808514), 0, Reporting.StringTable.GetString(812414), 0, Reporting.StringTable.GetString(812435), 0, _extraValues(1), 0, _extraValues(2), 0, _extraValues(3), 0, _extraValues(4), 0, ReportWriterRange)
                 Reporting.ReportPrinter.ApplyFormatting(ReportWriterRange, 0, 0)
                 Reporting.ReportPrinter.AddSectionEntry(144, 2, RulerWidth, SectionList)
             End If
@@ -222,7 +222,7 @@ Partial Public NotInheritable Class ARIMA11
             For Index = 1 To MatrixOrder
                 _extraValues(Index) = Correlation(Index + 1, SectionOneIndex + 1)
             Next Index
-            Reporting.ReportPrinter.Invoke(SectionOneIndex, 0, Correlation(1, SectionOneIndex + 1), DefaultIndex, Correlation(0, SectionOneIndex + 1), DefaultIndex, _extraValues(1), DefaultIndex, _extraValues(2), DefaultIndex, _extraValues(3), DefaultIndex, _extraValues(4), DefaultIndex, ReportWriterRange)
+            Reporting.ReportPrinter.WriteRow(SectionOneIndex, 0, Correlation(1, SectionOneIndex + 1), DefaultIndex, Correlation(0, SectionOneIndex + 1), DefaultIndex, _extraValues(1), DefaultIndex, _extraValues(2), DefaultIndex, _extraValues(3), DefaultIndex, _extraValues(4), DefaultIndex, ReportWriterRange)
             If Reporting.ReportSettings.PageLayout.CurrentPage >= Reporting.ReportSettings.PageLayout.PageLimit Then ' Just about to print next page
                 ' If we are just about to print the next page then set flag that this is not the last page
                 ' when we call printreport the next time it will know it isn't the last page and will continue printing the rest of the lines

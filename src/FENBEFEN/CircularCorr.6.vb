@@ -51,13 +51,13 @@ Partial Public NotInheritable Class CircularCorr
         Next
         ReportPrinter.WriteBlankLine(_headerSettings)
         If _roseSettings.ShowNotes Then
-            ReportPrinter.WriteRow(StringTable.GetString(17547), 0, _headerSettings)
-            ReportPrinter.WriteRow(StringTable.GetString(937791), 0, _headerSettings)
-            ReportPrinter.WriteRow(StringTable.GetString(937949), 0, _headerSettings)
-            ReportPrinter.WriteRow(StringTable.GetString(938079), 0, _headerSettings)
-            ReportPrinter.WriteRow(StringTable.GetString(938198), 0, _headerSettings)
-            ReportPrinter.WriteRow(StringTable.GetString(938289), 0, _headerSettings)
-            ReportPrinter.WriteRow(StringTable.GetString(938421), 0, _headerSettings)
+            ReportPrinter.WriteCells(StringTable.GetString(17547), 0, _headerSettings)
+            ReportPrinter.WriteCells(StringTable.GetString(937791), 0, _headerSettings)
+            ReportPrinter.WriteCells(StringTable.GetString(937949), 0, _headerSettings)
+            ReportPrinter.WriteCells(StringTable.GetString(938079), 0, _headerSettings)
+            ReportPrinter.WriteCells(StringTable.GetString(938198), 0, _headerSettings)
+            ReportPrinter.WriteCells(StringTable.GetString(938289), 0, _headerSettings)
+            ReportPrinter.WriteCells(StringTable.GetString(938421), 0, _headerSettings)
             ReportPrinter.WriteBlankLine(_headerSettings)
         End If
     End Sub

@@ -17,7 +17,7 @@ Dim SSPseudoR2 As Double, Temp As Double, Temp2 As Double
         ReportSettings.PageLayout.OutputWidth = 9 + RPT.NumActiveXs
         LineCount = 0
 
-        ReportPrinter.GetPageMetrics(6, 6, ColumnWidth, Sections)
+        ReportPrinter.AddSectionEntry(6, 6, ColumnWidth, Sections)
         Report.FirstSectionTitle = 1
 
    'figure out the first row that gets chi-sq tests

@@ -27,11 +27,11 @@ Partial Public NotInheritable Class Props2corr2014
             ReportPrinter.ApplyTabStops(_rulers(12), _document)
             ' All three header rows and the data row hold eight cells each. Keep the column order
             ' the same in all four.
-            ReportPrinter.WriteCells(StringTable.GetString(893770), 0, StringTable.GetString(915714), 0, StringTable.GetString(951696), 0, StringTable.GetString(84070), 0,
+            ReportPrinter.WriteRow(StringTable.GetString(893770), 0, StringTable.GetString(915714), 0, StringTable.GetString(951696), 0, StringTable.GetString(84070), 0,
                                      StringTable.GetString(951715), 0, StringTable.GetString(84133), 0, StringTable.GetString(1195853), 0, StringTable.GetString(800326), 0, _document)
-            ReportPrinter.WriteCells(StringTable.GetString(348075), 0, StringTable.GetString(808044), 0, StringTable.GetString(1194612), 0, StringTable.GetString(892861), 0,
+            ReportPrinter.WriteRow(StringTable.GetString(348075), 0, StringTable.GetString(808044), 0, StringTable.GetString(1194612), 0, StringTable.GetString(892861), 0,
                                      StringTable.GetString(1194612), 0, StringTable.GetString(892861), 0, StringTable.GetString(892861), 0, StringTable.GetString(1164498), 0, _document)
-            ReportPrinter.WriteCells(StringTable.GetString(437238), 0, StringTable.GetString(1195864), 0, StringTable.GetString(340278), 0, StringTable.GetString(799963), 0,
+            ReportPrinter.WriteRow(StringTable.GetString(437238), 0, StringTable.GetString(1195864), 0, StringTable.GetString(340278), 0, StringTable.GetString(799963), 0,
                                      StringTable.GetString(340278), 0, StringTable.GetString(799963), 0, StringTable.GetString(799963), 0,
                                      StringTable.GetString(947594) & _calcState.AlphaText & StringTable.GetString(233983), 0, _document)
             ' Reset to 0, 0 so the data row is written without the header formatting.
@@ -51,7 +51,7 @@ Partial Public NotInheritable Class Props2corr2014
             _rowValues(7) = ValueFormatter.FormatValue(_cellRow.ConfidenceData.PValue, _cellRow.ProbFormat)
             ' The decision is stored as given, with no formatting.
             _rowValues(8) = _cellRow.ConfidenceData.Decision
-            ReportPrinter.WriteCells(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0,
+            ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0,
                                      _rowValues(5), 0, _rowValues(6), 0, _rowValues(7), 0, _rowValues(8), 0, _document)
             ReportPrinter.WriteBlankLine(_document)
             ReportPrinter.WriteCells(StringTable.GetString(1194736), 0, _document)

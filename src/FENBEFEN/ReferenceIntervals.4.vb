@@ -89,10 +89,10 @@ Partial Public NotInheritable Class ReferenceIntervals
 
         'Column headings
         ReportPrinter.ApplyFormatting(_report, 1, 1)
-        ReportPrinter.WriteCells(StringTable.GetString(894855), 0, StringTable.GetString(893770), 0, StringTable.GetString(892831), 0, StringTable.GetString(198178), 0, StringTable.GetString(915714), 0, StringTable.GetString(915714), 0, StringTable.GetString(1244928), 0, StringTable.GetString(1244947), 0, _report)
-        ReportPrinter.WriteCells(StringTable.GetString(894855), 0, StringTable.GetString(893770), 0, StringTable.GetString(892831), 0, StringTable.GetString(198178), 0, StringTable.GetString(915714), 0, StringTable.GetString(915714), 0, StringTable.GetString(1244962), 0, StringTable.GetString(1244981), 0, _report)
-        ReportPrinter.WriteCells(j, 0, StringTable.GetString(893770), 0, StringTable.GetString(894117), 0, StringTable.GetString(198178), 0, StringTable.GetString(1244990), 0, StringTable.GetString(1245011), 0, StringTable.GetString(770339), 0, StringTable.GetString(770339), 0, _report)
-        ReportPrinter.WriteCells(d, 0, StringTable.GetString(204463), 0, StringTable.GetString(811639), 0, StringTable.GetString(413761), 0, StringTable.GetString(1245032), 0, StringTable.GetString(1245053), 0, StringTable.GetString(1245074), 0, StringTable.GetString(817308), 0, _report)
+        ReportPrinter.WriteRow(StringTable.GetString(894855), 0, StringTable.GetString(893770), 0, StringTable.GetString(892831), 0, StringTable.GetString(198178), 0, StringTable.GetString(915714), 0, StringTable.GetString(915714), 0, StringTable.GetString(1244928), 0, StringTable.GetString(1244947), 0, _report)
+        ReportPrinter.WriteRow(StringTable.GetString(894855), 0, StringTable.GetString(893770), 0, StringTable.GetString(892831), 0, StringTable.GetString(198178), 0, StringTable.GetString(915714), 0, StringTable.GetString(915714), 0, StringTable.GetString(1244962), 0, StringTable.GetString(1244981), 0, _report)
+        ReportPrinter.WriteRow(j, 0, StringTable.GetString(893770), 0, StringTable.GetString(894117), 0, StringTable.GetString(198178), 0, StringTable.GetString(1244990), 0, StringTable.GetString(1245011), 0, StringTable.GetString(770339), 0, StringTable.GetString(770339), 0, _report)
+        ReportPrinter.WriteRow(d, 0, StringTable.GetString(204463), 0, StringTable.GetString(811639), 0, StringTable.GetString(413761), 0, StringTable.GetString(1245032), 0, StringTable.GetString(1245053), 0, StringTable.GetString(1245074), 0, StringTable.GetString(817308), 0, _report)
         ReportPrinter.ApplyFormatting(_report, 0, 0)
 
         'Loop thru the rows
@@ -152,11 +152,11 @@ Partial Public NotInheritable Class ReferenceIntervals
                 ' on the next line with an empty first cell.
                 If Len(_rowValues(0)) > _maxWidth Then
                     ReportPrinter.WriteCells(_rowValues(0), 0, _report)
-                    ReportPrinter.WriteCells("", 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(6), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(7), 0, _rowValues(8), 0, _report)
+                    ReportPrinter.WriteRow("", 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(6), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(7), 0, _rowValues(8), 0, _report)
                 Else
                     ' Values are written in the order 2, 3, 6, 4, 5, 7, 8 to match the column
                     ' headings, not in array order.
-                    ReportPrinter.WriteCells(_rowValues(0), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(6), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(7), 0, _rowValues(8), 0, _report)
+                    ReportPrinter.WriteRow(_rowValues(0), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(6), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(7), 0, _rowValues(8), 0, _report)
                 End If
             Next
         Next

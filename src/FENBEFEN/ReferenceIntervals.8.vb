@@ -130,7 +130,7 @@ Partial Public NotInheritable Class ReferenceIntervals
 				ReportPrinter.ApplyTabStops(Xln2, _report)
 				ReportPrinter.WriteCells(VS, 0, VbL, 0, VbL, 0, _report)
 				ReportPrinter.ApplyTabStops(Xln3, _report)
-				ReportPrinter.Invoke(Vstring, 0, StringTable.GetString(623777), 0, StringTable.GetString(340963), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, StringTable.GetString(340963), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _report)
+				ReportPrinter.WriteRow(Vstring, 0, StringTable.GetString(623777), 0, StringTable.GetString(340963), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, StringTable.GetString(340963), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _report)
 			Case 1
 				Dim vlatex3 As String = StringTable.GetString(1245508) & ValueFormatter.FormatValue(_betaValue * 100, _numberFormat2) & StringTable.GetString(1245621)
 				ReportPrinter.ApplyTabStops(Xln1, _report)

@@ -34,34 +34,34 @@ Partial Public NotInheritable Class TwoMeansGS
                     If Ini = 0 Or j = 0 Then
                         j = 1
                         _report.TitleRuler = _rulers(1)
-                        Reporting.ReportPrinter.BeginSection(_report)
+                        Reporting.ReportPrinter.WriteTitleBlock(_report)
                         MinB = 0.8
                         MinS = 0.1
                         ' These are the column weights for the ruler. Slots four to eight all
                         ' share the minimum weight MinS.
                         Sr = New Double(9) {0.0, 0.5, 1.8, 1.2, MinS, MinS, MinS, MinS, MinS, 0.01}
-                        Reporting.ReportPrinter.FillWeights(0, Sr, ptmp)
-                        Reporting.ReportPrinter.ApplyRuler(ptmp, _report)
-                        Reporting.ReportPrinter.SetPosition(_report, 1, 1)
-                        Reporting.ReportPrinter.WriteTitle(Reporting.StringTable.GetString(1327448) & Index.ToString, 0, _report)
-                        Reporting.ReportPrinter.SetPosition(_report, 0, 0)
-                        Reporting.ReportPrinter.WriteRow(Reporting.StringTable.GetString(1321596) & Reporting.ValueFormatter.FormatValue(_looks(Index).InfoMaxVal(Index), _valueFormat), 0, _report)
-                        Reporting.ReportPrinter.WriteRow(Reporting.StringTable.GetString(1327547) & Reporting.ValueFormatter.FormatValue(_looks(Index).InfoVal(Index), _valueFormat), 0, _report)
+                        Reporting.ReportPrinter.ApplyRulerPreset(0, Sr, ptmp)
+                        Reporting.ReportPrinter.ApplyTabStops(ptmp, _report)
+                        Reporting.ReportPrinter.ApplyFormatting(_report, 1, 1)
+                        Reporting.ReportPrinter.WriteTitle2(Reporting.StringTable.GetString(1327448) & Index.ToString, 0, _report)
+                        Reporting.ReportPrinter.ApplyFormatting(_report, 0, 0)
+                        Reporting.ReportPrinter.WriteCells(Reporting.StringTable.GetString(1321596) & Reporting.ValueFormatter.FormatValue(_looks(Index).InfoMaxVal(Index), _valueFormat), 0, _report)
+                        Reporting.ReportPrinter.WriteCells(Reporting.StringTable.GetString(1327547) & Reporting.ValueFormatter.FormatValue(_looks(Index).InfoVal(Index), _valueFormat), 0, _report)
                         ' This guard avoids dividing by zero. For example, InfoVal 30 over
                         ' InfoMaxVal 120 prints 0.25.
                         If _looks(Index).InfoMaxVal(Index) > 0 Then
-                            Reporting.ReportPrinter.WriteRow(Reporting.StringTable.GetString(1327596) & Reporting.ValueFormatter.FormatValue(_looks(Index).InfoVal(Index) / _looks(Index).InfoMaxVal(Index), PropsFormat), 0, _report)
+                            Reporting.ReportPrinter.WriteCells(Reporting.StringTable.GetString(1327596) & Reporting.ValueFormatter.FormatValue(_looks(Index).InfoVal(Index) / _looks(Index).InfoMaxVal(Index), PropsFormat), 0, _report)
                         End If
-                        Reporting.ReportPrinter.WriteRow(Reporting.StringTable.GetString(1327667) & Reporting.ValueFormatter.FormatValue(_looks(Index).PPwr, PowerFormat), 0, _report)
-                        Reporting.ReportPrinter.SetPosition(_report, 1, 1)
+                        Reporting.ReportPrinter.WriteCells(Reporting.StringTable.GetString(1327667) & Reporting.ValueFormatter.FormatValue(_looks(Index).PPwr, PowerFormat), 0, _report)
+                        Reporting.ReportPrinter.ApplyFormatting(_report, 1, 1)
                         Hd1 = New String() {Reporting.StringTable.GetString(1327704), Reporting.StringTable.GetString(917582), Reporting.StringTable.GetString(1327717)}
                         Hd2 = New String() {Reporting.StringTable.GetString(437238), Reporting.StringTable.GetString(340963), Reporting.StringTable.GetString(1327740)}
                         ' The section is closed before the two header rows, so those rows go into
                         ' the table after the heading block.
-                        Reporting.ReportPrinter.EndSection(_report)
-                        Reporting.ReportPrinter.WriteRow(Hd1(0), 0, Hd1(1), 0, Hd1(2), 0, _report)
-                        Reporting.ReportPrinter.WriteRow(Hd2(0), 0, Hd2(1), 0, Hd2(2), 0, _report)
-                        Reporting.ReportPrinter.SetPosition(_report, 0, 0)
+                        Reporting.ReportPrinter.WriteBlankLine(_report)
+                        Reporting.ReportPrinter.WriteCells(Hd1(0), 0, Hd1(1), 0, Hd1(2), 0, _report)
+                        Reporting.ReportPrinter.WriteCells(Hd2(0), 0, Hd2(1), 0, Hd2(2), 0, _report)
+                        Reporting.ReportPrinter.ApplyFormatting(_report, 0, 0)
                     End If
                     ' ReDim clears all eleven slots, so values from the previous m do not carry
                     ' over. Only slots 1 to 3 are used.
@@ -104,7 +104,7 @@ Partial Public NotInheritable Class TwoMeansGS
                         End Select
                         If k > 0 Then
                             Ini = Ini + 1
-                            Reporting.ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _report)
+                            Reporting.ReportPrinter.WriteCells(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _report)
                             ' When the page limit is reached, Ini is set to zero so the next row
                             ' starts under a new heading.
                             If Reporting.ReportSettings.PageLayout.CurrentPage >= Reporting.ReportSettings.PageLayout.PageLimit Then Ini = 0
@@ -114,10 +114,10 @@ Partial Public NotInheritable Class TwoMeansGS
                     End If
                 Next m
             End With
-			Reporting.ReportPrinter.EndSection(_report)
-			Reporting.ReportPrinter.WriteRow(Reporting.StringTable.GetString(1327766), 0, _report)
-			Reporting.ReportPrinter.WriteRow(Reporting.StringTable.GetString(1327992), 0, _report)
-			Reporting.ReportPrinter.CloseTable(_report)
+			Reporting.ReportPrinter.WriteBlankLine(_report)
+			Reporting.ReportPrinter.WriteCells(Reporting.StringTable.GetString(1327766), 0, _report)
+			Reporting.ReportPrinter.WriteCells(Reporting.StringTable.GetString(1327992), 0, _report)
+			Reporting.ReportPrinter.WriteSectionBreaks(_report)
 		End If
 	End Sub
 End Class

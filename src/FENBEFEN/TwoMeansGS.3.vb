@@ -122,7 +122,7 @@ Partial Public NotInheritable Class TwoMeansGS
                 Reporting.ReportPrinter.ApplyFormatting(_report, 0, 0)
 
                 ' ExtraLabel is appended to this heading line on every page.
-                Reporting.ReportPrinter.WriteRow(Reporting.StringTable.GetString(1320623) + ExtraLabel, 0, _report)
+                Reporting.ReportPrinter.WriteCells(Reporting.StringTable.GetString(1320623) + ExtraLabel, 0, _report)
                 Reporting.ReportPrinter.ApplyFormatting(_report, 1, 1)
                 Reporting.ReportPrinter.WriteBlankLine(_report)
                 Reporting.ReportPrinter.WriteRow(Reporting.StringTable.GetString(893770), 0, Reporting.StringTable.GetString(1320664), 0, Reporting.StringTable.GetString(1320681), 0, Reporting.StringTable.GetString(1320664), 0, Reporting.StringTable.GetString(1320681), 0, Reporting.StringTable.GetString(84070), 0, Reporting.StringTable.GetString(84133), 0, _report)

@@ -45,7 +45,7 @@ Partial Public NotInheritable Class TwoMeansGSa
                 Reporting.ReportPrinter.WriteCells((Reporting.StringTable.GetString((1320623)) & _group1Label), 0, _report)
                 Reporting.ReportPrinter.ApplyFormatting(_report, 1, 1)
                 Reporting.ReportPrinter.WriteBlankLine(_report)
-                Reporting.ReportPrinter.Invoke(
+                Reporting.ReportPrinter.WriteRow(
 Reporting.StringTable.GetString((893770)), 0, 
 Reporting.StringTable.GetString((1320664)), 0, 
 Reporting.StringTable.GetString((1320681)), 0, 
@@ -54,7 +54,7 @@ Reporting.StringTable.GetString((1320681)), 0,
 Reporting.StringTable.GetString((84070)), 0, 
 Reporting.StringTable.GetString((84133)), 0, _report)
 
-                Reporting.ReportPrinter.Invoke(
+                Reporting.ReportPrinter.WriteRow(
 Reporting.StringTable.GetString((893770)), 0, 
 Reporting.StringTable.GetString((1320698)), 0, 
 Reporting.StringTable.GetString((1320698)), 0, 
@@ -64,7 +64,7 @@ Reporting.StringTable.GetString((1320698)), 0,
 Reporting.StringTable.GetString((1320698)), 0, 
  _report)
 
-                Reporting.ReportPrinter.Invoke(
+                Reporting.ReportPrinter.WriteRow(
 Reporting.StringTable.GetString((893770)), 0, 
 Reporting.StringTable.GetString((1320715)), 0, 
 Reporting.StringTable.GetString((1320715)), 0, 
@@ -74,7 +74,7 @@ Reporting.StringTable.GetString((352763)), 0,
 Reporting.StringTable.GetString((352763)), 0, 
  _report)
 
-                Reporting.ReportPrinter.Invoke(
+                Reporting.ReportPrinter.WriteRow(
 Reporting.StringTable.GetString((339539)), 0, 
 Reporting.StringTable.GetString((1320749)), 0, 
 Reporting.StringTable.GetString((1320749)), 0, 
@@ -117,7 +117,7 @@ Reporting.StringTable.GetString((808044)), 0,
             lines = lines + 1
 
             ' Only elements 1 to 7 are printed: the stage number plus three pairs of limits.
-            Reporting.ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, _rowValues(7), 0, _report)
+            Reporting.ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, _rowValues(7), 0, _report)
 
             ' Resetting the count makes the next stage reprint the title and column headings on a
             ' new page. It is skipped after the last stage, so no heading block is left without

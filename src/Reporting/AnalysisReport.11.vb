@@ -85,8 +85,8 @@ Partial Friend NotInheritable Class AnalysisReport
 				ReportPrinter.ApplyFormatting(HeTestKind, 1, 1)
 				ReportPrinter.ApplyTabStops(_rulers(13), HeTestKind)
 				'       Print headers for summary table.
-				ReportPrinter.Invoke("", 0, "", 0, StringTable.GetString(808561), 0, StringTable.GetString(808561), 0, StringTable.GetString(843027), 0, StringTable.GetString(799489), 0, StringTable.GetString(799489), 0, HeTestKind)
-				ReportPrinter.Invoke(StringTable.GetString(803426), 0, StringTable.GetString(830424), 0, StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, StringTable.GetString(843034), 0, StringTable.GetString(830499), 0, StringTable.GetString(830514), 0, HeTestKind)
+				ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(808561), 0, StringTable.GetString(808561), 0, StringTable.GetString(843027), 0, StringTable.GetString(799489), 0, StringTable.GetString(799489), 0, HeTestKind)
+				ReportPrinter.WriteRow(StringTable.GetString(803426), 0, StringTable.GetString(830424), 0, StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, StringTable.GetString(843034), 0, StringTable.GetString(830499), 0, StringTable.GetString(830514), 0, HeTestKind)
 				ReportPrinter.ApplyFormatting(HeTestKind, 0, 0)
 			End If
 			Lag = Lag + 1
@@ -112,7 +112,7 @@ Partial Friend NotInheritable Class AnalysisReport
 			_rowValues(3) = DetailRows(ItemIndex).NumTerms
 			_rowValues(4) = DetailRows(ItemIndex).MX
 			_rowValues(5) = ValueFormatter.FormatValue(DetailRows(ItemIndex).LogLike, HeaderText)
-			ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), Alignment, _rowValues(3), Alignment, _rowValues(4), Alignment, _rowValues(5), 0, _rowValues(6), Alignment, _rowValues(7), Alignment, HeTestKind)
+			ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), Alignment, _rowValues(3), Alignment, _rowValues(4), Alignment, _rowValues(5), 0, _rowValues(6), Alignment, _rowValues(7), Alignment, HeTestKind)
 			If Lag = ReportSettings.PageLayout.PageLimit Or ItemIndex = DetailCount Then
 				Lag = 0
 				ReportPrinter.WriteBlankLine(HeTestKind)

@@ -42,10 +42,10 @@ Partial Friend NotInheritable Class AnalysisState
                     ReportPrinter.WriteBlankLine(Heterogeneity)
                     ReportPrinter.ApplyFormatting(Heterogeneity, 1, 1)
                     ReportPrinter.ApplyTabStops(_rulers(10), Heterogeneity)
-                    ReportPrinter.WriteCells("", 0, "", 0, StringTable.GetString(808561), 0, StringTable.GetString(808561), 0, StringTable.GetString(843027), 0, "", 0,
+                    ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(808561), 0, StringTable.GetString(808561), 0, StringTable.GetString(843027), 0, "", 0,
            StringTable.GetString(799489), 0, StringTable.GetString(799489), 0, Heterogeneity)
 
-                    ReportPrinter.WriteCells(StringTable.GetString(803426), 0, StringTable.GetString(830424), 0, StringTable.GetString(951249), 0, StringTable.GetString(951260), 0,
+                    ReportPrinter.WriteRow(StringTable.GetString(803426), 0, StringTable.GetString(830424), 0, StringTable.GetString(951249), 0, StringTable.GetString(951260), 0,
                     StringTable.GetString(843034), 0, StringTable.GetString(650404), 0, StringTable.GetString(830499), 0, StringTable.GetString(830514), 0, Heterogeneity)
                     ReportPrinter.ApplyFormatting(Heterogeneity, 0, 0)
                 End If
@@ -86,7 +86,7 @@ Partial Friend NotInheritable Class AnalysisState
                 If PoissonDetails(I).Action <> 1 Then
                     If PoissonDetails(I).VarOut > 0 Then _rowValues(8) = _model.DataSet.Terms(PoissonDetails(I).VarOut).NameCase
                 End If
-                ReportPrinter.WriteCells(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), IterationLimit, _rowValues(4), IterationLimit, _rowValues(5), 0, _rowValues(6), IterationLimit, _rowValues(7), 0, _rowValues(8), 0, Heterogeneity)
+                ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), IterationLimit, _rowValues(4), IterationLimit, _rowValues(5), 0, _rowValues(6), IterationLimit, _rowValues(7), 0, _rowValues(8), 0, Heterogeneity)
                 ' Zeroing the counter after a full page or the last row makes the next row start a
                 ' new header.
                 If Iterations = ReportSettings.PageLayout.PageLimit Or I = RowOffset Then Iterations = 0

@@ -84,7 +84,7 @@ Partial Friend NotInheritable Class BoxPlotDataBuilder
 				
 			Next CurrentCase
 			
-			Call ReportPrinter.CloseTable(_document)
+			Call ReportPrinter.WriteSectionBreaks(_document)
 		End With
 	End Sub
 End Class

@@ -15,7 +15,7 @@ Namespace Reporting
 		End Select
 		
 		'Now do TSLA Format statement for top of section
-		ReportPrinter.GetPageMetrics(152, 2, SectionCount, _sections)
+		ReportPrinter.AddSectionEntry(152, 2, SectionCount, _sections)
 		
 		_document.FirstSectionTitle = 1
 		
@@ -36,9 +36,9 @@ Namespace Reporting
 
 		ReportPrinter.ApplyTabStops(ValueRuler, _document)
 		ReportPrinter.WriteBlankLine(_document)
-		ReportPrinter.Invoke("", 0, "", 0, StringTable.GetString(799926), 0, StringTable.GetString(204463), 0, "", 0, "", 0, StringTable.GetString(898789), 0, _document)
+		ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(799926), 0, StringTable.GetString(204463), 0, "", 0, "", 0, StringTable.GetString(898789), 0, _document)
 
-		ReportPrinter.Invoke(StringTable.GetString(799228), 0, StringTable.GetString(797856), 0, StringTable.GetString(799939), 0, StringTable.GetString(800021), 0, StringTable.GetString(799438), 0, StringTable.GetString(817308), 0, StringTable.GetString(898812) & _options.AlphaTestsStr & StringTable.GetString(898819), 0, _document)
+		ReportPrinter.WriteRow(StringTable.GetString(799228), 0, StringTable.GetString(797856), 0, StringTable.GetString(799939), 0, StringTable.GetString(800021), 0, StringTable.GetString(799438), 0, StringTable.GetString(817308), 0, StringTable.GetString(898812) & _options.AlphaTestsStr & StringTable.GetString(898819), 0, _document)
 
 		ReportPrinter.ApplyFormatting(_document, 0, 0)
 		Slope = -1.7E+308
@@ -58,7 +58,7 @@ Namespace Reporting
 			' Report kind 428 omits the overall model row.
 			Case 428
 			Case Else
-				ReportPrinter.Invoke(StringTable.GetString(584088), 0, AltModel.NAX, _rowCounter, ValueFormatter.FormatValue(AltModel.SSModel, AltModel.Fmt(6)), _rowCounter, ValueFormatter.FormatValue(AltModel.MSModel, AltModel.Fmt(6)), _rowCounter, ValueFormatter.FormatValue(AltModel.FRatio, AltModel.Fmt(12)), _rowCounter, ValueFormatter.FormatValue(AltModel.FFProb, AltModel.Fmt(8)), _rowCounter, _probMarker, _rowCounter, _document)
+				ReportPrinter.WriteRow(StringTable.GetString(584088), 0, AltModel.NAX, _rowCounter, ValueFormatter.FormatValue(AltModel.SSModel, AltModel.Fmt(6)), _rowCounter, ValueFormatter.FormatValue(AltModel.MSModel, AltModel.Fmt(6)), _rowCounter, ValueFormatter.FormatValue(AltModel.FRatio, AltModel.Fmt(12)), _rowCounter, ValueFormatter.FormatValue(AltModel.FFProb, AltModel.Fmt(8)), _rowCounter, _probMarker, _rowCounter, _document)
 		End Select
 		
 		'Fill CoefTest cells, tests on individual coefficients

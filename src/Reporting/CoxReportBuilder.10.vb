@@ -8,7 +8,7 @@ Namespace Reporting
 		Private Sub WriteCoxSections()
 			ReportSettings.PageLayout.OutputWidth = 7 + _model.NumActiveXs
 			_lineCount = 0
-			ReportPrinter.GetPageMetrics(6, 6, _sectionCount, _sections)
+			ReportPrinter.AddSectionEntry(6, 6, _sectionCount, _sections)
 
 			_previousValue = 0
 

@@ -22,11 +22,11 @@ Partial Friend NotInheritable Class DemingRegressionReport
 		ReportPrinter.WriteSectionHeader(StringTable.GetString(714341) & If(Regression.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(CStr(Regression.GroupingLabels(GrpNum)), False), ""), "", 0, Document)
 		ReportPrinter.ApplyTabStops(Rulers(5), Document)
 		ReportPrinter.ApplyFormatting(Document, 1, 0)
-		ReportPrinter.Invoke(StringTable.GetString(198178), 0, StringTable.GetString(50054), 0, StringTable.GetString(50054), 0, StringTable.GetString(1000221), 0, StringTable.GetString(1000221), 0, StringTable.GetString(340985), 0, "", 0, Document)
-		ReportPrinter.Invoke(StringTable.GetString(198178), 0, StringTable.GetString(50054), 0, StringTable.GetString(50054), 0, StringTable.GetString(1000766), 0, StringTable.GetString(1000785), 0, StringTable.GetString(644428), 0, "", 0, Document)
+		ReportPrinter.WriteRow(StringTable.GetString(198178), 0, StringTable.GetString(50054), 0, StringTable.GetString(50054), 0, StringTable.GetString(1000221), 0, StringTable.GetString(1000221), 0, StringTable.GetString(340985), 0, "", 0, Document)
+		ReportPrinter.WriteRow(StringTable.GetString(198178), 0, StringTable.GetString(50054), 0, StringTable.GetString(50054), 0, StringTable.GetString(1000766), 0, StringTable.GetString(1000785), 0, StringTable.GetString(644428), 0, "", 0, Document)
 		' The last heading column gets text only for Deming regression; other kinds leave it
 		' blank.
-		ReportPrinter.Invoke(StringTable.GetString(553675), 0, StringTable.GetString(352848), 0, StringTable.GetString(352851), 0, StringTable.GetString(1000804), 0, StringTable.GetString(1000823), 0, StringTable.GetString(1000842), 0, If(Regression.Reg_Type = Global.Reporting.Regression.RegressionKind.Deming, StringTable.GetString(809229), ""), 0, Document)
+		ReportPrinter.WriteRow(StringTable.GetString(553675), 0, StringTable.GetString(352848), 0, StringTable.GetString(352851), 0, StringTable.GetString(1000804), 0, StringTable.GetString(1000823), 0, StringTable.GetString(1000842), 0, If(Regression.Reg_Type = Global.Reporting.Regression.RegressionKind.Deming, StringTable.GetString(809229), ""), 0, Document)
 		ReportPrinter.ApplyFormatting(Document, 0, 0)
 	End Sub
 

@@ -83,7 +83,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
             RowValues(7) = ValueFormatter.FormatValue(Regression.Group(d).WeightedResid(ind), DecimalFormat.Resid)
 
             ' RowSpacing is passed only after the Y value. Every other cell gets 0.
-            ReportPrinter.Invoke(RowValues(1), 0, RowValues(2), 0, RowValues(3), RowSpacing, RowValues(4), 0, RowValues(5), 0, RowValues(6), 0, RowValues(7), 0, Document)
+            ReportPrinter.WriteRow(RowValues(1), 0, RowValues(2), 0, RowValues(3), RowSpacing, RowValues(4), 0, RowValues(5), 0, RowValues(6), 0, RowValues(7), 0, Document)
 
         Next 'ind
         ' Two blank lines close each group's table before the next group starts.
@@ -120,9 +120,9 @@ Partial Friend NotInheritable Class DemingRegressionReport
         ReportPrinter.ApplyTabStops(Rulers(5), Document)
         ReportPrinter.ApplyFormatting(Document, 1, 0)
         '-------------------------------------------------------------------------------------
-        ReportPrinter.Invoke(StringTable.GetString(198178), 0, StringTable.GetString(50054), 0, StringTable.GetString(50054), 0, StringTable.GetString(1000951), 0, StringTable.GetString(1000968), 0, StringTable.GetString(1000985), 0, If(Regression.Reg_Type = Reporting.Regression.RegressionKind.Deming, StringTable.GetString(998408), ""), 0, Document)
-        ReportPrinter.Invoke(StringTable.GetString(198178), 0, StringTable.GetString(50054), 0, StringTable.GetString(50054), 0, StringTable.GetString(57007), 0, StringTable.GetString(57007), 0, StringTable.GetString(1001006), 0, StringTable.GetString(1001027), 0, Document)
-        ReportPrinter.Invoke(StringTable.GetString(553675), 0, StringTable.GetString(352848), 0, StringTable.GetString(352851), 0, StringTable.GetString(1001046), 0, StringTable.GetString(1001063), 0, StringTable.GetString(1001080), 0, StringTable.GetString(1001006), 0, Document)
+        ReportPrinter.WriteRow(StringTable.GetString(198178), 0, StringTable.GetString(50054), 0, StringTable.GetString(50054), 0, StringTable.GetString(1000951), 0, StringTable.GetString(1000968), 0, StringTable.GetString(1000985), 0, If(Regression.Reg_Type = Reporting.Regression.RegressionKind.Deming, StringTable.GetString(998408), ""), 0, Document)
+        ReportPrinter.WriteRow(StringTable.GetString(198178), 0, StringTable.GetString(50054), 0, StringTable.GetString(50054), 0, StringTable.GetString(57007), 0, StringTable.GetString(57007), 0, StringTable.GetString(1001006), 0, StringTable.GetString(1001027), 0, Document)
+        ReportPrinter.WriteRow(StringTable.GetString(553675), 0, StringTable.GetString(352848), 0, StringTable.GetString(352851), 0, StringTable.GetString(1001046), 0, StringTable.GetString(1001063), 0, StringTable.GetString(1001080), 0, StringTable.GetString(1001006), 0, Document)
 
         ReportPrinter.ApplyFormatting(Document, 0, 0)
     End Sub

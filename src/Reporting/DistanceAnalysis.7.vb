@@ -80,7 +80,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
                 CellObjects(_columnCursor) = _messages(16) & CStr(_columnCursor)
             End If
         Next _columnCursor
-        ReportPrinter.Invoke(CellObjects(0), 0, CellObjects(1), 0, CellObjects(2), 0, CellObjects(3), 0, CellObjects(4), 0, CellObjects(5), 0, CellObjects(6), 0, CellObjects(7), 0, _heWriter)
+        ReportPrinter.WriteRow(CellObjects(0), 0, CellObjects(1), 0, CellObjects(2), 0, CellObjects(3), 0, CellObjects(4), 0, CellObjects(5), 0, CellObjects(6), 0, CellObjects(7), 0, _heWriter)
 
         ReportPrinter.ApplyFormatting(_heWriter, 0, 0)
 
@@ -124,7 +124,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
             Next _columnCursor
             CellObjects(0) = _labels(_rowCursor)
 
-            ReportPrinter.Invoke(CellObjects(0), _zeroIndex, CellObjects(1), _zeroIndex, CellObjects(2), _zeroIndex, CellObjects(3), _zeroIndex, CellObjects(4), _zeroIndex, CellObjects(5), _zeroIndex, CellObjects(6), _zeroIndex, CellObjects(7), _zeroIndex, _heWriter)
+            ReportPrinter.WriteRow(CellObjects(0), _zeroIndex, CellObjects(1), _zeroIndex, CellObjects(2), _zeroIndex, CellObjects(3), _zeroIndex, CellObjects(4), _zeroIndex, CellObjects(5), _zeroIndex, CellObjects(6), _zeroIndex, CellObjects(7), _zeroIndex, _heWriter)
 
             If _progressTicks = ReportSettings.PageLayout.PageLimit And _rowCursor < _itemCount Then
                 _progressTicks = 0

@@ -209,7 +209,7 @@ Friend NotInheritable Class LayoutBuilder4
 			' Only the totals row fills a seventh cell, so this Invoke call passes one more pair
 			' than the two before it.
 			cellValues(7) = StringTable.GetString(936057)
-			ReportPrinter.Invoke(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, cellValues(7), CellFormat, ParagraphFormat)
+			ReportPrinter.WriteRow(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, cellValues(7), CellFormat, ParagraphFormat)
 			ReportPrinter.WriteBlankLine(ParagraphFormat)
 			ReportPrinter.WriteBlankLine(ParagraphFormat)
 

@@ -167,7 +167,7 @@ Namespace Reporting
 
         ReportPrinter.ApplyTabStops(RulerList(4), ReportSection)
         ReportPrinter.WriteCells(StringTable.GetString(908445), 0, ReportPhrases(30), 0, "", 0, ReportSection)
-        ReportPrinter.Invoke(ReportPhrases(28), 0, ReportPhrases(32), 0, ReportPhrases(32), 0, ParameterValues(1), 0, ParameterValues(2), 0, ParameterValues(3), 0, ParameterValues(4), 0, ReportSection)
+        ReportPrinter.WriteRow(ReportPhrases(28), 0, ReportPhrases(32), 0, ReportPhrases(32), 0, ParameterValues(1), 0, ParameterValues(2), 0, ParameterValues(3), 0, ParameterValues(4), 0, ReportSection)
         ReportPrinter.ApplyFormatting(ReportSection, 0, 0)
         ReportPrinter.AddSectionEntry(144, 13, ReportRowCount, SectionList)
       End If
@@ -186,7 +186,7 @@ Namespace Reporting
         If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit Then
           WriteFooter()
         End If
-        ReportPrinter.Invoke(IterationCount, FormatFlag, InitialError, FormatFlag, LambdaDamping, FormatFlag, ParameterEstimates(1), FormatFlag, ParameterEstimates(2), FormatFlag, ParameterEstimates(3), FormatFlag, ParameterEstimates(4), FormatFlag, ReportSection)
+        ReportPrinter.WriteRow(IterationCount, FormatFlag, InitialError, FormatFlag, LambdaDamping, FormatFlag, ParameterEstimates(1), FormatFlag, ParameterEstimates(2), FormatFlag, ParameterEstimates(3), FormatFlag, ParameterEstimates(4), FormatFlag, ReportSection)
       End If
     End Sub
 #End Region

@@ -60,7 +60,7 @@ Partial Friend NotInheritable Class PlotReportBuilder
                     End If
                     _footerLabel = StringTable.GetString(819786)
                     'enter title lines
-                    Call ReportPrinter.Invoke("", 0, _
+                    Call ReportPrinter.WriteRow("", 0, _
                         "", 0, _
                         "", 0, _
                         "", 0, _
@@ -68,7 +68,7 @@ Partial Friend NotInheritable Class PlotReportBuilder
                         _dataSet.Title, 0, _
                         StringTable.GetString(804509), 0, _
                         _pageHeader)
-                    Call ReportPrinter.Invoke("", 0, _
+                    Call ReportPrinter.WriteRow("", 0, _
                         "", 0, _
                         "", 0, _
                         "", 0, _
@@ -76,7 +76,7 @@ Partial Friend NotInheritable Class PlotReportBuilder
                         StringTable.GetString(84133), 0, _
                         _rangeLabel, 0, _
                         _pageHeader)
-                    Call ReportPrinter.Invoke(_groupCaption, 0, _
+                    Call ReportPrinter.WriteRow(_groupCaption, 0, _
                         "", 0, _
                         "", 0, _
                         _outcomeLabel, 0, _
@@ -85,7 +85,7 @@ Partial Friend NotInheritable Class PlotReportBuilder
                         _footerLabel, 0, _
                         _pageHeader)
 
-                    Call ReportPrinter.Invoke(_varCaption, 0, _
+                    Call ReportPrinter.WriteRow(_varCaption, 0, _
                         StringTable.GetString(682307), 0, _
                         StringTable.GetString(682312), 0, _
                         _timeLabel, 0, _
@@ -131,7 +131,7 @@ Partial Friend NotInheritable Class PlotReportBuilder
                             _outputFields(7) = ""
                             _outputFields(1) = StringTable.GetString(180489)
                         End If
-                        Call ReportPrinter.Invoke(_outputFields(1), 0, _outputFields(2), _dataSet.Rows, _outputFields(3), _dataSet.Rows, _outputFields(4), _dataSet.Rows, _outputFields(5), _dataSet.Rows, _outputFields(6), _dataSet.Rows, _outputFields(7), _dataSet.Rows, _pageHeader)
+                        Call ReportPrinter.WriteRow(_outputFields(1), 0, _outputFields(2), _dataSet.Rows, _outputFields(3), _dataSet.Rows, _outputFields(4), _dataSet.Rows, _outputFields(5), _dataSet.Rows, _outputFields(6), _dataSet.Rows, _outputFields(7), _dataSet.Rows, _pageHeader)
                         ' Checked only after a data row is written. Clearing the flag at the page
                         ' limit makes the next row rewrite the whole title block, so titles repeat
                         ' on each new page.

@@ -43,9 +43,9 @@ Partial Friend NotInheritable Class ReportBuilder11
             ReportPrinter.WriteTitle2(TitleStr, 0, _header)
             ReportPrinter.WriteBlankLine(_header)
             ReportPrinter.ApplyTabStops(RulerStyle, _header)
-            ReportPrinter.WriteCells("", 0, StringTable.GetString(201726), 0, StringTable.GetString(128886), 0, StringTable.GetString(1165093), 0, StringTable.GetString(899368), 0, "", 0, StringTable.GetString(800326), 0, _header)
-            ReportPrinter.WriteCells(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(340974), 0, StringTable.GetString(1165112), 0, StringTable.GetString(899391), 0, StringTable.GetString(799954), 0, StringTable.GetString(1164498), 0, _header)
-            ReportPrinter.WriteCells(StringTable.GetString(340341), 0, StringTable.GetString(899406), 0, StringTable.GetString(899415), 0, StringTable.GetString(821983), 0, StringTable.GetString(899426), 0, StringTable.GetString(799963), 0, _regressionResult.AlphaTestsStr & StringTable.GetString(898819), 0, _header)
+            ReportPrinter.WriteRow("", 0, StringTable.GetString(201726), 0, StringTable.GetString(128886), 0, StringTable.GetString(1165093), 0, StringTable.GetString(899368), 0, "", 0, StringTable.GetString(800326), 0, _header)
+            ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(340974), 0, StringTable.GetString(1165112), 0, StringTable.GetString(899391), 0, StringTable.GetString(799954), 0, StringTable.GetString(1164498), 0, _header)
+            ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(899406), 0, StringTable.GetString(899415), 0, StringTable.GetString(821983), 0, StringTable.GetString(899426), 0, StringTable.GetString(799963), 0, _regressionResult.AlphaTestsStr & StringTable.GetString(898819), 0, _header)
             ReportPrinter.ApplyFormatting(_header, 0, 0)
          End If
 

@@ -26,19 +26,19 @@ Partial Friend NotInheritable Class ReportBuilder11
         _lineCount = 0
         Select Case _frameKind
             Case 1
-                ReportPrinter.GetPageMetrics(149, 95, _sectionIndex, _sections)
+                ReportPrinter.AddSectionEntry(149, 95, _sectionIndex, _sections)
 
             Case 2
-                ReportPrinter.GetPageMetrics(150, 96, _sectionIndex, _sections)
+                ReportPrinter.AddSectionEntry(150, 96, _sectionIndex, _sections)
 
             Case 3
-                ReportPrinter.GetPageMetrics(134, 103, _sectionIndex, _sections)
+                ReportPrinter.AddSectionEntry(134, 103, _sectionIndex, _sections)
 
             Case 4
-                ReportPrinter.GetPageMetrics(151, 106, _sectionIndex, _sections)
+                ReportPrinter.AddSectionEntry(151, 106, _sectionIndex, _sections)
 
             Case 5
-                ReportPrinter.GetPageMetrics(172, 172, _sectionIndex, _sections)
+                ReportPrinter.AddSectionEntry(172, 172, _sectionIndex, _sections)
         End Select
         ' A flag of zero is replaced by 2 before any rows are computed.
         If _regressionResult.DfBetasFlag = 0 Then _regressionResult.DfBetasFlag = 2

@@ -12,7 +12,7 @@ Namespace Reporting
 			NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(200858))
 			' CInt rounds halves to even, so 3 terms give 16.5, which becomes 16.
 			ReportSettings.PageLayout.OutputWidth = CInt(12 + _regressionResult.Mdl.NumTerms * 1.5)
-			ReportPrinter.GetPageMetrics(152, 2, _sectionIndex, _sections)
+			ReportPrinter.AddSectionEntry(152, 2, _sectionIndex, _sections)
 			_header.FirstSectionTitle = 1
 
 			' Formats and spacing hold one entry per column, with index 0 unused. Both arrays must

@@ -36,8 +36,8 @@ Partial Friend NotInheritable Class ReportBuilder11
     ReportPrinter.WriteTitle2(StringTable.GetString(655586), 0, _header)
 
     ReportPrinter.ApplyTabStops(Ruler, _header)
-    ReportPrinter.WriteCells("", 0, "", 0, "", 0, StringTable.GetString(799926), 0, StringTable.GetString(204463), 0, "", 0, StringTable.GetString(799954), 0, StringTable.GetString(797452), 0, _header)
-    ReportPrinter.WriteCells(StringTable.GetString(799228), 0, StringTable.GetString(797856), 0, StringTable.GetString(650404), 0, StringTable.GetString(799939), 0, StringTable.GetString(800021), 0, StringTable.GetString(799438), 0, StringTable.GetString(799963), 0, StringTable.GetString(37189) & _regressionResult.AlphaTestsStr & StringTable.GetString(920129), 0, _header)
+    ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(799926), 0, StringTable.GetString(204463), 0, "", 0, StringTable.GetString(799954), 0, StringTable.GetString(797452), 0, _header)
+    ReportPrinter.WriteRow(StringTable.GetString(799228), 0, StringTable.GetString(797856), 0, StringTable.GetString(650404), 0, StringTable.GetString(799939), 0, StringTable.GetString(800021), 0, StringTable.GetString(799438), 0, StringTable.GetString(799963), 0, StringTable.GetString(37189) & _regressionResult.AlphaTestsStr & StringTable.GetString(920129), 0, _header)
     ReportPrinter.ApplyFormatting(_header, 0, 0)
 
     ' Only slot 3 is used. It serves as a scratch cell for the R² column and the total-row label.
@@ -65,7 +65,7 @@ Partial Friend NotInheritable Class ReportBuilder11
     End If
     ' Only the model row gets the F ratio, probability and power cells. The other rows end after
     ' mean square.
-    ReportPrinter.WriteCells(_labels2(19), 0, _regressionResult.NAX, _zeroIndex, _rowValues(3), _zeroIndex, ValueFormatter.FormatValue(_regressionResult.SSModel, _regressionResult.Fmt(6)), _zeroIndex, ValueFormatter.FormatValue(_regressionResult.MSModel, _regressionResult.Fmt(6)), _zeroIndex, ValueFormatter.FormatValue(_regressionResult.FRatio, _regressionResult.Fmt(12)), _zeroIndex, ValueFormatter.FormatValue(_regressionResult.FFProb, _regressionResult.Fmt(8)), _zeroIndex, ValueFormatter.FormatValue(BetaValue, _regressionResult.Fmt(8)), _zeroIndex, _header)
+    ReportPrinter.WriteRow(_labels2(19), 0, _regressionResult.NAX, _zeroIndex, _rowValues(3), _zeroIndex, ValueFormatter.FormatValue(_regressionResult.SSModel, _regressionResult.Fmt(6)), _zeroIndex, ValueFormatter.FormatValue(_regressionResult.MSModel, _regressionResult.Fmt(6)), _zeroIndex, ValueFormatter.FormatValue(_regressionResult.FRatio, _regressionResult.Fmt(12)), _zeroIndex, ValueFormatter.FormatValue(_regressionResult.FFProb, _regressionResult.Fmt(8)), _zeroIndex, ValueFormatter.FormatValue(BetaValue, _regressionResult.Fmt(8)), _zeroIndex, _header)
     ' The error row shows the unexplained share, for example R² 0.8 gives 0.2. A negative R²
     ' counts as unavailable and leaves the cell blank.
     If _regressionResult.RSquare >= 0 Then

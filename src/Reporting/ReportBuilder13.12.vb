@@ -22,9 +22,9 @@ Namespace Reporting
 
                     ReportPrinter.ApplyTabStops(_rulers(3), _sheet)
 
-                    ReportPrinter.WriteCells("", 0, StringTable.GetString(201726), 0, "", 0, StringTable.GetString(1183919), 0, "", 0, StringTable.GetString(416322) + Data.Method + StringTable.GetString(29085), 0, StringTable.GetString(416393) + Data.Method + StringTable.GetString(29085), 0, _sheet)
-                    ReportPrinter.WriteCells(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(128886), 0, StringTable.GetString(1183932), 0, StringTable.GetString(799954), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, _sheet)
-                    ReportPrinter.WriteCells(StringTable.GetString(340341), 0, StringTable.GetString(949562), 0, StringTable.GetString(340974), 0, StringTable.GetString(1183943), 0, StringTable.GetString(799963), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, _sheet)
+                    ReportPrinter.WriteRow("", 0, StringTable.GetString(201726), 0, "", 0, StringTable.GetString(1183919), 0, "", 0, StringTable.GetString(416322) + Data.Method + StringTable.GetString(29085), 0, StringTable.GetString(416393) + Data.Method + StringTable.GetString(29085), 0, _sheet)
+                    ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(128886), 0, StringTable.GetString(1183932), 0, StringTable.GetString(799954), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, _sheet)
+                    ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(949562), 0, StringTable.GetString(340974), 0, StringTable.GetString(1183943), 0, StringTable.GetString(799963), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, _sheet)
 
                     ReportPrinter.ApplyFormatting(_sheet, 0, 0)
                 End If
@@ -77,9 +77,9 @@ Namespace Reporting
                     ' A label longer than Data.Levels takes its own line. The values follow on the
                     ' next line, under an empty first cell.
                     ReportPrinter.WriteCells(_rowValues(1), 0, _sheet)
-                    ReportPrinter.WriteCells("", 0, _rowValues(2), OutputFlags, _rowValues(3), OutputFlags, _rowValues(4), OutputFlags, _rowValues(5), OutputFlags, _rowValues(6), OutputFlags, _rowValues(7), OutputFlags, _sheet)
+                    ReportPrinter.WriteRow("", 0, _rowValues(2), OutputFlags, _rowValues(3), OutputFlags, _rowValues(4), OutputFlags, _rowValues(5), OutputFlags, _rowValues(6), OutputFlags, _rowValues(7), OutputFlags, _sheet)
                 Else
-                    ReportPrinter.WriteCells(_rowValues(1), 0, _rowValues(2), OutputFlags, _rowValues(3), OutputFlags, _rowValues(4), OutputFlags, _rowValues(5), OutputFlags, _rowValues(6), OutputFlags, _rowValues(7), OutputFlags, _sheet)
+                    ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), OutputFlags, _rowValues(3), OutputFlags, _rowValues(4), OutputFlags, _rowValues(5), OutputFlags, _rowValues(6), OutputFlags, _rowValues(7), OutputFlags, _sheet)
                 End If
 
                 ' A section closes when it reaches the page limit or after the last parameter.

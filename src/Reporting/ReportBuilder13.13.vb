@@ -13,8 +13,8 @@ Namespace Reporting
             _sheet.FirstSectionTitle = 1
             ReportPrinter.WriteTitle2(StringTable.GetString(865766), 0, _sheet)
             ReportPrinter.ApplyTabStops(_rulers(4), _sheet)
-            ReportPrinter.WriteCells("", 0, StringTable.GetString(584088), 0, StringTable.GetString(340974), 0, StringTable.GetString(843027), 0, "", 0, "", 0, StringTable.GetString(824216), 0, _sheet)
-            ReportPrinter.WriteCells(StringTable.GetString(584088), 0, StringTable.GetString(797856), 0, StringTable.GetString(797856), 0, StringTable.GetString(843034), 0, StringTable.GetString(950567), 0, StringTable.GetString(1135969), 0, StringTable.GetString(647241), 0, _sheet)
+            ReportPrinter.WriteRow("", 0, StringTable.GetString(584088), 0, StringTable.GetString(340974), 0, StringTable.GetString(843027), 0, "", 0, "", 0, StringTable.GetString(824216), 0, _sheet)
+            ReportPrinter.WriteRow(StringTable.GetString(584088), 0, StringTable.GetString(797856), 0, StringTable.GetString(797856), 0, StringTable.GetString(843034), 0, StringTable.GetString(950567), 0, StringTable.GetString(1135969), 0, StringTable.GetString(647241), 0, _sheet)
             ReportPrinter.ApplyFormatting(_sheet, 0, 0)
 
             ' Each derived value is twice a difference of the fitted quantities, e.g. Sigma 10,
@@ -38,9 +38,9 @@ Namespace Reporting
 
             ' The sixth column is always the fourth plus twice the row's count (1, NumActiveXs,
             ' Iterations2); keep the three rows consistent.
-            ReportPrinter.WriteCells(StringTable.GetString(387269), 0, 1, OutputFlags, Data.Kappa - 1.0, 0, ValueFormatter.FormatValue(Data.Variance, FormatStrings(6)), OutputFlags, ValueFormatter.FormatValue(LowerBound2, FormatStrings(6)), OutputFlags, ValueFormatter.FormatValue(LowerBound2 + 2.0, FormatStrings(6)), OutputFlags, ValueFormatter.FormatValue(TopMargin, FormatStrings(13)), OutputFlags, _sheet)
-            ReportPrinter.WriteCells(StringTable.GetString(584088), 0, _subModel.NumActiveXs, OutputFlags, Data.Kappa - _subModel.NumActiveXs, 0, ValueFormatter.FormatValue(Data.Lower, FormatStrings(6)), OutputFlags, ValueFormatter.FormatValue(UpperBound2, FormatStrings(6)), OutputFlags, ValueFormatter.FormatValue(UpperBound2 + 2.0 * _subModel.NumActiveXs, FormatStrings(6)), OutputFlags, ValueFormatter.FormatValue(BottomMargin, FormatStrings(13)), OutputFlags, _sheet)
-            ReportPrinter.WriteCells(StringTable.GetString(81903), 0, Data.Kappa, OutputFlags, Data.Kappa - Data.Iterations2, 0, ValueFormatter.FormatValue(Data.Sigma, FormatStrings(6)), OutputFlags, ValueFormatter.FormatValue(MinEffect, FormatStrings(6)), OutputFlags, ValueFormatter.FormatValue(MinEffect + 2.0 * Data.Iterations2, FormatStrings(6)), OutputFlags, ValueFormatter.FormatValue(Offset, FormatStrings(13)), OutputFlags, _sheet)
+            ReportPrinter.WriteRow(StringTable.GetString(387269), 0, 1, OutputFlags, Data.Kappa - 1.0, 0, ValueFormatter.FormatValue(Data.Variance, FormatStrings(6)), OutputFlags, ValueFormatter.FormatValue(LowerBound2, FormatStrings(6)), OutputFlags, ValueFormatter.FormatValue(LowerBound2 + 2.0, FormatStrings(6)), OutputFlags, ValueFormatter.FormatValue(TopMargin, FormatStrings(13)), OutputFlags, _sheet)
+            ReportPrinter.WriteRow(StringTable.GetString(584088), 0, _subModel.NumActiveXs, OutputFlags, Data.Kappa - _subModel.NumActiveXs, 0, ValueFormatter.FormatValue(Data.Lower, FormatStrings(6)), OutputFlags, ValueFormatter.FormatValue(UpperBound2, FormatStrings(6)), OutputFlags, ValueFormatter.FormatValue(UpperBound2 + 2.0 * _subModel.NumActiveXs, FormatStrings(6)), OutputFlags, ValueFormatter.FormatValue(BottomMargin, FormatStrings(13)), OutputFlags, _sheet)
+            ReportPrinter.WriteRow(StringTable.GetString(81903), 0, Data.Kappa, OutputFlags, Data.Kappa - Data.Iterations2, 0, ValueFormatter.FormatValue(Data.Sigma, FormatStrings(6)), OutputFlags, ValueFormatter.FormatValue(MinEffect, FormatStrings(6)), OutputFlags, ValueFormatter.FormatValue(MinEffect + 2.0 * Data.Iterations2, FormatStrings(6)), OutputFlags, ValueFormatter.FormatValue(Offset, FormatStrings(13)), OutputFlags, _sheet)
             ReportPrinter.WriteBlankLine(_sheet)
         End Sub
 

@@ -23,8 +23,8 @@ Partial Friend NotInheritable Class ReportBuilder13
                 ReportPrinter.ApplyFormatting(_sheet, 1, 1)
                 ReportPrinter.WriteTitle2(StringTable.GetString(865983), 0, _sheet)
                 ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, StringTable.GetString(416322) & Data.Method & StringTable.GetString(29085), 0, StringTable.GetString(416393) & Data.Method & StringTable.GetString(29085), 0, _sheet)
-                ReportPrinter.Invoke("", 0, Data.Label2, 0, StringTable.GetString(568862), 0, StringTable.GetString(128886), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, Data.Caption, 0, _sheet)
-                ReportPrinter.Invoke(StringTable.GetString(553675), 0, StringTable.GetString(1072033), 0, StringTable.GetString(340963), 0, StringTable.GetString(340974), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, StringTable.GetString(1072040), 0, _sheet)
+                ReportPrinter.WriteRow("", 0, Data.Label2, 0, StringTable.GetString(568862), 0, StringTable.GetString(128886), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, Data.Caption, 0, _sheet)
+                ReportPrinter.WriteRow(StringTable.GetString(553675), 0, StringTable.GetString(1072033), 0, StringTable.GetString(340963), 0, StringTable.GetString(340974), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, StringTable.GetString(1072040), 0, _sheet)
                 ReportPrinter.ApplyFormatting(_sheet, 0, 0)
             End If '_linesOnPage = 0
 
@@ -56,7 +56,7 @@ Partial Friend NotInheritable Class ReportBuilder13
 
                 _rowValues(7) = ValueFormatter.FormatValue(.Weight, FormatStrings(8))
             End With
-            ReportPrinter.Invoke(_rowValues(1), OutputFlags, _rowValues(2), OutputFlags, _rowValues(3), OutputFlags, _rowValues(4), OutputFlags, _rowValues(5), OutputFlags, _rowValues(6), OutputFlags, _rowValues(7), OutputFlags, _sheet)
+            ReportPrinter.WriteRow(_rowValues(1), OutputFlags, _rowValues(2), OutputFlags, _rowValues(3), OutputFlags, _rowValues(4), OutputFlags, _rowValues(5), OutputFlags, _rowValues(6), OutputFlags, _rowValues(7), OutputFlags, _sheet)
 
             ' Resetting at the page limit or on the last row makes the next row reprint the
             ' headings.
@@ -93,8 +93,8 @@ Partial Friend NotInheritable Class ReportBuilder13
                 ReportPrinter.ApplyTabStops(_rulers(9), _sheet)
                 ReportPrinter.ApplyFormatting(_sheet, 1, 1)
                 ReportPrinter.WriteTitle2(StringTable.GetString(1183488) & ValueFormatter.FormatValue(Data.Margin2, FormatStrings(7)), 0, _sheet)
-                ReportPrinter.Invoke("", 0, StringTable.GetString(180489), 0, StringTable.GetString(1072114), 0, StringTable.GetString(1072114), 0, StringTable.GetString(1072114), 0, StringTable.GetString(1072114), 0, StringTable.GetString(1072114), 0, _sheet)
-                ReportPrinter.Invoke("", 0, StringTable.GetString(654168), 0, StringTable.GetString(1072133), 0, StringTable.GetString(1072133), 0, StringTable.GetString(1072133), 0, StringTable.GetString(1072133), 0, StringTable.GetString(1072133), 0, _sheet)
+                ReportPrinter.WriteRow("", 0, StringTable.GetString(180489), 0, StringTable.GetString(1072114), 0, StringTable.GetString(1072114), 0, StringTable.GetString(1072114), 0, StringTable.GetString(1072114), 0, StringTable.GetString(1072114), 0, _sheet)
+                ReportPrinter.WriteRow("", 0, StringTable.GetString(654168), 0, StringTable.GetString(1072133), 0, StringTable.GetString(1072133), 0, StringTable.GetString(1072133), 0, StringTable.GetString(1072133), 0, StringTable.GetString(1072133), 0, _sheet)
 
                 ' Only the first five counts get columns. Counts beyond five are not shown, and
                 ' unused columns stay empty.
@@ -104,7 +104,7 @@ Partial Friend NotInheritable Class ReportBuilder13
                         _rowValues(ColumnIndex) = Data.Doses(ColumnIndex)
                     End If
                 Next 'ColumnIndex
-                ReportPrinter.Invoke(StringTable.GetString(553675), 0, StringTable.GetString(942393), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _sheet)
+                ReportPrinter.WriteRow(StringTable.GetString(553675), 0, StringTable.GetString(942393), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _sheet)
                 ReportPrinter.ApplyFormatting(_sheet, 0, 0)
             End If '_linesOnPage = 0
 
@@ -142,7 +142,7 @@ Partial Friend NotInheritable Class ReportBuilder13
                 Next 'ColumnIndex
             End If 'ScaleFactor > 0
 
-            ReportPrinter.Invoke(_rowValues(1), OutputFlags, _rowValues(2), OutputFlags, _rowValues(3), OutputFlags, _rowValues(4), OutputFlags, _rowValues(5), OutputFlags, _rowValues(6), OutputFlags, _rowValues(7), OutputFlags, _sheet)
+            ReportPrinter.WriteRow(_rowValues(1), OutputFlags, _rowValues(2), OutputFlags, _rowValues(3), OutputFlags, _rowValues(4), OutputFlags, _rowValues(5), OutputFlags, _rowValues(6), OutputFlags, _rowValues(7), OutputFlags, _sheet)
 
             If _linesOnPage = ReportSettings.PageLayout.PageLimit Or RowIndex = Data.CountType.Total Then _linesOnPage = 0
         Next 'RowIndex

@@ -54,8 +54,8 @@ Partial Friend NotInheritable Class ReportBuilder14
                 ReportPrinter.WriteTitle2(StringTable.GetString(865479), 0, _document)
                 ReportPrinter.WriteBlankLine(_document)
                 ReportPrinter.ApplyTabStops(Ruler, _document)
-                ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(863256), 0, StringTable.GetString(863256), 0, StringTable.GetString(863256), 0, StringTable.GetString(853160), 0, StringTable.GetString(853160), 0, StringTable.GetString(853160), 0, _document)
-                ReportPrinter.Invoke(StringTable.GetString(951465), 0, StringTable.GetString(650404), 0, StringTable.GetString(799438), 0, StringTable.GetString(845474), 0, StringTable.GetString(650404), 0, StringTable.GetString(799438), 0, StringTable.GetString(845474), 0, _document)
+                ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(863256), 0, StringTable.GetString(863256), 0, StringTable.GetString(863256), 0, StringTable.GetString(853160), 0, StringTable.GetString(853160), 0, StringTable.GetString(853160), 0, _document)
+                ReportPrinter.WriteRow(StringTable.GetString(951465), 0, StringTable.GetString(650404), 0, StringTable.GetString(799438), 0, StringTable.GetString(845474), 0, StringTable.GetString(650404), 0, StringTable.GetString(799438), 0, StringTable.GetString(845474), 0, _document)
                 ReportPrinter.ApplyFormatting(_document, 0, 0)
             End If
             _linesOnPage += 1

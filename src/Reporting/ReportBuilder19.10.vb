@@ -106,8 +106,8 @@ Namespace Reporting
                     ReportPrinter.WriteTitle2(StringTable.GetString(867185), 0, _headerType)
                     ReportPrinter.WriteBlankLine(_headerType)
                     ReportPrinter.ApplyTabStops(_rulers(10), _headerType)
-                    ReportPrinter.WriteCells("", 0, "", 0, StringTable.GetString(808561), 0, StringTable.GetString(808561), 0, StringTable.GetString(843027), 0, "", 0, StringTable.GetString(799489), 0, StringTable.GetString(799489), 0, _headerType)
-                    ReportPrinter.WriteCells(StringTable.GetString(803426), 0, StringTable.GetString(830424), 0, StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, StringTable.GetString(843034), 0, StringTable.GetString(650404), 0, StringTable.GetString(830499), 0, StringTable.GetString(830514), 0, _headerType)
+                    ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(808561), 0, StringTable.GetString(808561), 0, StringTable.GetString(843027), 0, "", 0, StringTable.GetString(799489), 0, StringTable.GetString(799489), 0, _headerType)
+                    ReportPrinter.WriteRow(StringTable.GetString(803426), 0, StringTable.GetString(830424), 0, StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, StringTable.GetString(843034), 0, StringTable.GetString(650404), 0, StringTable.GetString(830499), 0, StringTable.GetString(830514), 0, _headerType)
                     ReportPrinter.ApplyFormatting(_headerType, 0, 0)
                 End If
 
@@ -144,7 +144,7 @@ Namespace Reporting
                     _rowValues(8) = _analysisData.Fit.Terms(_poissonDetails(_rowIndex2).VarOut).NameCase
                 End If
 
-                ReportPrinter.WriteCells(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), 0, _rowValues(6), _columnGap, _rowValues(7), 0, _rowValues(8), 0, _headerType)
+                ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), 0, _rowValues(6), _columnGap, _rowValues(7), 0, _rowValues(8), 0, _headerType)
 
                 ' The final step also resets the counter, so the count is 0 once the loop ends.
                 If _linesOnPage = ReportSettings.PageLayout.PageLimit Or _rowIndex2 = _sectionCount Then

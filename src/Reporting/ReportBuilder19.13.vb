@@ -49,16 +49,16 @@ Partial Friend NotInheritable Class ReportBuilder19
                     _headerType)
 
                 'titles ready tabular listing of the results
-                ReportPrinter.WriteCells("", _
+                ReportPrinter.WriteRow("", _
                     0, StringTable.GetString(201726), 0, StringTable.GetString(416322) & _analysisData.ConfidenceLabel & StringTable.GetString(29085), _
                     0, StringTable.GetString(416393) & _analysisData.ConfidenceLabel & StringTable.GetString(29085), _
                     0, StringTable.GetString(884549), 0, StringTable.GetString(416322), 0, StringTable.GetString(416393), 0, _headerType)
 
-                ReportPrinter.WriteCells( _
+                ReportPrinter.WriteRow( _
                     StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, StringTable.GetString(824648), 0, _analysisData.ConfidenceLabel & StringTable.GetString(912713), _
                         0, _analysisData.ConfidenceLabel & StringTable.GetString(912713), 0, _headerType)
 
-                ReportPrinter.WriteCells( _
+                ReportPrinter.WriteRow( _
                     StringTable.GetString(340341), 0, StringTable.GetString(949562), 0, StringTable.GetString(960044), 0, StringTable.GetString(960044), 0, StringTable.GetString(960031), 0, StringTable.GetString(960065), 0, StringTable.GetString(960065), 0, _headerType)
 
                 ReportPrinter.ApplyFormatting( _
@@ -175,11 +175,11 @@ Partial Friend NotInheritable Class ReportBuilder19
                 ReportPrinter.WriteCells( _
                     _rowValues(1), 0, _headerType)
 
-                ReportPrinter.WriteCells( _
+                ReportPrinter.WriteRow( _
                     "", 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _rowValues(7), _columnGap, _headerType)
 
             Else
-                ReportPrinter.WriteCells( _
+                ReportPrinter.WriteRow( _
                     _rowValues(1), 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _rowValues(7), _columnGap, _headerType)
 
             End If

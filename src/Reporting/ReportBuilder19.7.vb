@@ -36,9 +36,9 @@ Namespace Reporting
                     ReportPrinter.WriteTitle2(StringTable.GetString(654135), 0, _headerType)
 
                     '***** write out the title line     """
-                    ReportPrinter.WriteCells("", 0, "", 0, StringTable.GetString(802546), 0, StringTable.GetString(166081), 0, StringTable.GetString(100926), 0, StringTable.GetString(958939), 0, StringTable.GetString(802546), 0, _headerType)
-                    ReportPrinter.WriteCells("", 0, "", 0, StringTable.GetString(632602), 0, StringTable.GetString(958960), 0, StringTable.GetString(884549), 0, StringTable.GetString(912726), 0, StringTable.GetString(215447), 0, _headerType)
-                    ReportPrinter.WriteCells(StringTable.GetString(553675), 0, _analysisData.IDVariable, 0, StringTable.GetString(912726), 0, StringTable.GetString(660732), 0, StringTable.GetString(660737), 0, StringTable.GetString(958979), 0, StringTable.GetString(958992), 0, _headerType)
+                    ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(802546), 0, StringTable.GetString(166081), 0, StringTable.GetString(100926), 0, StringTable.GetString(958939), 0, StringTable.GetString(802546), 0, _headerType)
+                    ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(632602), 0, StringTable.GetString(958960), 0, StringTable.GetString(884549), 0, StringTable.GetString(912726), 0, StringTable.GetString(215447), 0, _headerType)
+                    ReportPrinter.WriteRow(StringTable.GetString(553675), 0, _analysisData.IDVariable, 0, StringTable.GetString(912726), 0, StringTable.GetString(660732), 0, StringTable.GetString(660737), 0, StringTable.GetString(958979), 0, StringTable.GetString(958992), 0, _headerType)
 
                     ReportPrinter.ApplyFormatting(_headerType, 0, 0)
                 End If
@@ -67,7 +67,7 @@ Namespace Reporting
                     _hazardValue = Math.Exp(-_hazardValue)
                     _rowValues(7) = ValueFormatter.FormatValue(_hazardValue, _formatStrings(7))
 
-                    ReportPrinter.WriteCells(_rowValues(1), _columnGap, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _rowValues(7), _columnGap, _headerType)
+                    ReportPrinter.WriteRow(_rowValues(1), _columnGap, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _rowValues(7), _columnGap, _headerType)
                 End With
 
                 'Are we at the end of a group

@@ -55,9 +55,9 @@ Namespace Reporting
                     Call ReportPrinter.WriteBlankLine(_document)
                     Call ReportPrinter.ApplyTabStops(ruler, _document)
 
-                    Call ReportPrinter.WriteCells("", 0, StringTable.GetString(201726), 0, StringTable.GetString(128886), 0, StringTable.GetString(1165093), 0, StringTable.GetString(899368), 0, "", 0, StringTable.GetString(800326), 0, _document)
-                    Call ReportPrinter.WriteCells(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(340974), 0, StringTable.GetString(1165112), 0, StringTable.GetString(899391), 0, StringTable.GetString(799954), 0, StringTable.GetString(1164498), 0, _document)
-                    Call ReportPrinter.WriteCells(StringTable.GetString(340341), 0, StringTable.GetString(899406), 0, StringTable.GetString(899415), 0, StringTable.GetString(821983), 0, StringTable.GetString(899426), 0, StringTable.GetString(799963), 0, (Results.AlphaTestsStr & StringTable.GetString(898819)), 0, _document)
+                    Call ReportPrinter.WriteRow("", 0, StringTable.GetString(201726), 0, StringTable.GetString(128886), 0, StringTable.GetString(1165093), 0, StringTable.GetString(899368), 0, "", 0, StringTable.GetString(800326), 0, _document)
+                    Call ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(340974), 0, StringTable.GetString(1165112), 0, StringTable.GetString(899391), 0, StringTable.GetString(799954), 0, StringTable.GetString(1164498), 0, _document)
+                    Call ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(899406), 0, StringTable.GetString(899415), 0, StringTable.GetString(821983), 0, StringTable.GetString(899426), 0, StringTable.GetString(799963), 0, (Results.AlphaTestsStr & StringTable.GetString(898819)), 0, _document)
                     Call ReportPrinter.ApplyFormatting(_document, 0, 0)
                 End If
                 LinesOnPage += 1

@@ -224,7 +224,7 @@ Partial Friend NotInheritable Class ReportBuilder22
                             Call ReportPrinter.ApplyTabStops(ruler4, _document)
                             Call ReportPrinter.ApplyFormatting(_document, 1, 0)
                             Call ReportPrinter.WriteCells("", 0, StringTable.GetString(827985), 0, "", 0, StringTable.GetString(863917), 0, _document)
-                            Call ReportPrinter.Invoke(StringTable.GetString(553675), 0, StringTable.GetString(57007), 0, StringTable.GetString(644936), 0, StringTable.GetString(863924), 0, StringTable.GetString(645038), 0, StringTable.GetString(649221), 0, StringTable.GetString(644980), 0, _document)
+                            Call ReportPrinter.WriteRow(StringTable.GetString(553675), 0, StringTable.GetString(57007), 0, StringTable.GetString(644936), 0, StringTable.GetString(863924), 0, StringTable.GetString(645038), 0, StringTable.GetString(649221), 0, StringTable.GetString(644980), 0, _document)
                             Call ReportPrinter.ApplyFormatting(_document, 0, 0)
                         End If
                         LinesOnPage = LinesOnPage + 1
@@ -237,7 +237,7 @@ Partial Friend NotInheritable Class ReportBuilder22
                         _rowValues(6) = ValueFormatter.FormatValue(_currentObservation.Interval.Measure3, Results.Fmt(14))
                         _rowValues(7) = ValueFormatter.FormatValue(_currentObservation.Interval.Measure4, Results.Fmt(7))
 
-                        Call ReportPrinter.Invoke(_rowValues(1), BlankSpan, _rowValues(2), BlankSpan, _rowValues(3), BlankSpan, _rowValues(4), BlankSpan, _rowValues(5), BlankSpan, _rowValues(6), BlankSpan, _rowValues(7), BlankSpan, _document)
+                        Call ReportPrinter.WriteRow(_rowValues(1), BlankSpan, _rowValues(2), BlankSpan, _rowValues(3), BlankSpan, _rowValues(4), BlankSpan, _rowValues(5), BlankSpan, _rowValues(6), BlankSpan, _rowValues(7), BlankSpan, _document)
                     End If
                 Case 5
                     ' This layout filters only on Distance against WCut and ignores AllRows.

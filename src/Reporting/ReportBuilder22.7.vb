@@ -15,8 +15,8 @@ Partial Friend NotInheritable Class ReportBuilder22
         ReportPrinter.ApplyFormatting(_document, 1, 1)
         ReportPrinter.WriteTitle2(ResourceStrings.GetText(1166655), 0, _document)
         ReportPrinter.ApplyTabStops(RT, _document)
-        ReportPrinter.Invoke("", 0, "", 0, "", 0, ResourceStrings.GetText(799926), 0, ResourceStrings.GetText(204463), 0, "", 0, ResourceStrings.GetText(799954), 0, ResourceStrings.GetText(797452), 0, _document)
-        ReportPrinter.Invoke(ResourceStrings.GetText(799228), 0, ResourceStrings.GetText(797856), 0, ResourceStrings.GetText(650404), 0, ResourceStrings.GetText(799939), 0, ResourceStrings.GetText(800021), 0, ResourceStrings.GetText(799438), 0, ResourceStrings.GetText(799963),
+        ReportPrinter.WriteRow("", 0, "", 0, "", 0, ResourceStrings.GetText(799926), 0, ResourceStrings.GetText(204463), 0, "", 0, ResourceStrings.GetText(799954), 0, ResourceStrings.GetText(797452), 0, _document)
+        ReportPrinter.WriteRow(ResourceStrings.GetText(799228), 0, ResourceStrings.GetText(797856), 0, ResourceStrings.GetText(650404), 0, ResourceStrings.GetText(799939), 0, ResourceStrings.GetText(800021), 0, ResourceStrings.GetText(799438), 0, ResourceStrings.GetText(799963),
                        0, ResourceStrings.GetText(37189) & RegressionData.AlphaTestsStr & ResourceStrings.GetText(920129), 0, _document)
         ReportPrinter.ApplyFormatting(_document, 0, 0)
         If RegressionData.Model2.NoInt = 0 Then ReportPrinter.Invoke(ResourceStrings.GetText(387269), 0, 1 - RegressionData.Model2.NoInt, BlankSpan, "", 0, NumberFormatter.FormatValue(RegressionData.SSMean, RegressionData.Fmt(6)), BlankSpan, NumberFormatter.FormatValue(RegressionData.SSMean, RegressionData.Fmt(6)), BlankSpan, _document)
@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class ReportBuilder22
             ' the F ratio by the model degrees of freedom.
             If _xTickSpacing > 0.0 Then _markerSize = StatMath.EMTest(1.0 - RegressionData.AlphaTests, _xMaximum, _xTickSpacing) : _dispersionValue = 1.0 - StatMath.ProbEM(_markerSize, _xMaximum, _xTickSpacing, _xMaximum * RegressionData.FRatio)
         End If
-        ReportPrinter.Invoke(ResourceStrings.GetText(584088), 0, RegressionData.Nax, BlankSpan, NumberFormatter.FormatValue(RegressionData.RSquare, RegressionData.Fmt(2)), BlankSpan, NumberFormatter.FormatValue(RegressionData.SSModel, RegressionData.Fmt(6)), BlankSpan,
+        ReportPrinter.WriteRow(ResourceStrings.GetText(584088), 0, RegressionData.Nax, BlankSpan, NumberFormatter.FormatValue(RegressionData.RSquare, RegressionData.Fmt(2)), BlankSpan, NumberFormatter.FormatValue(RegressionData.SSModel, RegressionData.Fmt(6)), BlankSpan,
                        NumberFormatter.FormatValue(RegressionData.MSModel, RegressionData.Fmt(6)), BlankSpan, NumberFormatter.FormatValue(RegressionData.FRatio, RegressionData.Fmt(12)), BlankSpan,
                        NumberFormatter.FormatValue(RegressionData.FFProb, RegressionData.Fmt(8)), BlankSpan, NumberFormatter.FormatValue(_dispersionValue, RegressionData.Fmt(8)), BlankSpan, _document)
         ' Starting at 1, not 0, keeps the first term row from reprinting the headers just written
@@ -49,7 +49,7 @@ Partial Friend NotInheritable Class ReportBuilder22
             If _bootstrapReps = 1 Then
                 ' LinesOnPage is 0 only after a page filled, so the full header block is repeated
                 ' before the next row.
-                If LinesOnPage = 0 Then _document.TitleRuler = _rulers(2) : ReportPrinter.WriteTitleBlock(_document) : ReportPrinter.ApplyTabStops(_rulers(1), _document) : ReportPrinter.ApplyFormatting(_document, 1, 1) : ReportPrinter.WriteTitle2(ResourceStrings.GetText(1166655), 0, _document) : ReportPrinter.WriteBlankLine(_document) : ReportPrinter.ApplyTabStops(RT, _document) : ReportPrinter.Invoke("", 0, "", 0, "", 0, ResourceStrings.GetText(799926), 0, ResourceStrings.GetText(204463), 0, "", 0, ResourceStrings.GetText(799954), 0, ResourceStrings.GetText(797452), 0, _document) : ReportPrinter.Invoke(ResourceStrings.GetText(799228), 0, ResourceStrings.GetText(797856), 0, ResourceStrings.GetText(650404), 0, ResourceStrings.GetText(799939), 0, ResourceStrings.GetText(800021), 0, ResourceStrings.GetText(799438), 0, ResourceStrings.GetText(799963), 0, ResourceStrings.GetText(37189) & RegressionData.AlphaTestsStr & ResourceStrings.GetText(920129), 0, _document) : ReportPrinter.ApplyFormatting(_document, 0, 0)
+                If LinesOnPage = 0 Then _document.TitleRuler = _rulers(2) : ReportPrinter.WriteTitleBlock(_document) : ReportPrinter.ApplyTabStops(_rulers(1), _document) : ReportPrinter.ApplyFormatting(_document, 1, 1) : ReportPrinter.WriteTitle2(ResourceStrings.GetText(1166655), 0, _document) : ReportPrinter.WriteBlankLine(_document) : ReportPrinter.ApplyTabStops(RT, _document) : ReportPrinter.WriteRow("", 0, "", 0, "", 0, ResourceStrings.GetText(799926), 0, ResourceStrings.GetText(204463), 0, "", 0, ResourceStrings.GetText(799954), 0, ResourceStrings.GetText(797452), 0, _document) : ReportPrinter.WriteRow(ResourceStrings.GetText(799228), 0, ResourceStrings.GetText(797856), 0, ResourceStrings.GetText(650404), 0, ResourceStrings.GetText(799939), 0, ResourceStrings.GetText(800021), 0, ResourceStrings.GetText(799438), 0, ResourceStrings.GetText(799963), 0, ResourceStrings.GetText(37189) & RegressionData.AlphaTestsStr & ResourceStrings.GetText(920129), 0, _document) : ReportPrinter.ApplyFormatting(_document, 0, 0)
 
                 ' Sequential sum of squares is SSModel minus R2 * Sst, floored at 0 to absorb
                 ' rounding; for example, 50 - 0.4 * 100 = 10.

@@ -21,9 +21,9 @@ Namespace Reporting
                     Call ReportPrinter.SetRulerSixTabStops(ruler, 7, 0.5R, 1.5R, 2.1R, 2.6R, 3.5R, 3.6R, 6.0R, 0, 1, 1, 1, 1, _
                                  0, 0)
                     ReportPrinter.ApplyTabStops(ruler, _header)
-                    ReportPrinter.WriteCells("", 0, "", 0, StringTable.GetString(808561), 0, StringTable.GetString(808561), 0, _
+                    ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(808561), 0, StringTable.GetString(808561), 0, _
                                "", 0, StringTable.GetString(799489), 0, StringTable.GetString(799489), 0, _header)
-                    ReportPrinter.WriteCells(StringTable.GetString(803426), 0, StringTable.GetString(830424), 0, StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, _
+                    ReportPrinter.WriteRow(StringTable.GetString(803426), 0, StringTable.GetString(830424), 0, StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, _
                                StringTable.GetString(650404), 0, StringTable.GetString(830499), 0, StringTable.GetString(830514), 0, _header)
                     ReportPrinter.ApplyFormatting(_header, 0, 0)
                 End If
@@ -63,7 +63,7 @@ Namespace Reporting
                 If _modelResults.SSTotal > 0.0R Then
                     _rowValues(5) = ValueFormatter.FormatValue(_modelResults.PD(_rowIndex).R2, _modelResults.Fmt(2))
                 End If
-                ReportPrinter.WriteCells(_rowValues(1), 0, _rowValues(2), DecimalPlaces, _rowValues(3), DecimalPlaces, _
+                ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), DecimalPlaces, _rowValues(3), DecimalPlaces, _
                            _rowValues(4), DecimalPlaces, _rowValues(5), 0, _rowValues(6), DecimalPlaces, _
                            _rowValues(7), DecimalPlaces, _header)
                 ' Resetting the counter at the page limit or on the last row makes the next row

@@ -45,12 +45,12 @@ Namespace Reporting
             ReportPrinter.ApplyTabStops(R, _header)                                 '## COL HEADINGS RULER
             ' Blank cells keep the upper heading line aligned with the column ruler, so only some
             ' columns get a heading on this line.
-            ReportPrinter.Invoke("", 0, "", 0, _
+            ReportPrinter.WriteRow("", 0, "", 0, _
                         "", 0, StringTable.GetString(799926), 0, _
                         StringTable.GetString(204463), 0, "", 0, _
                         StringTable.GetString(799954), 0, StringTable.GetString(797452), 0, _header)
 
-            ReportPrinter.Invoke(StringTable.GetString(799228), 0, StringTable.GetString(797856), 0, StringTable.GetString(650404), 0, StringTable.GetString(799939), 0, _
+            ReportPrinter.WriteRow(StringTable.GetString(799228), 0, StringTable.GetString(797856), 0, StringTable.GetString(650404), 0, StringTable.GetString(799939), 0, _
                             StringTable.GetString(800021), 0, StringTable.GetString(799438), 0, StringTable.GetString(799963), 0, (StringTable.GetString(37189) + _modelResults.AlphaTestsStr + StringTable.GetString(920129)), 0, _header)
             ReportPrinter.ApplyFormatting(_header, 0, 0)                    '## RESET ALIGNMENT
 
@@ -81,7 +81,7 @@ Namespace Reporting
             Else
                 _rowValues(3) = ""
             End If
-            ReportPrinter.Invoke(_labelTexts(19), 0, _modelResults.Nax, DecimalPlaces, _rowValues(3), DecimalPlaces, ValueFormatter.FormatValue(_modelResults.SSModel, _modelResults.Fmt(6)), DecimalPlaces, ValueFormatter.FormatValue(_modelResults.MSModel, _modelResults.Fmt(6)), DecimalPlaces, ValueFormatter.FormatValue(_modelResults.FRatio, _modelResults.Fmt(12)), DecimalPlaces, ValueFormatter.FormatValue(_modelResults.FFProb, _modelResults.Fmt(8)), DecimalPlaces, ValueFormatter.FormatValue(_alphaValue, _modelResults.Fmt(8)), DecimalPlaces, _header)
+            ReportPrinter.WriteRow(_labelTexts(19), 0, _modelResults.Nax, DecimalPlaces, _rowValues(3), DecimalPlaces, ValueFormatter.FormatValue(_modelResults.SSModel, _modelResults.Fmt(6)), DecimalPlaces, ValueFormatter.FormatValue(_modelResults.MSModel, _modelResults.Fmt(6)), DecimalPlaces, ValueFormatter.FormatValue(_modelResults.FRatio, _modelResults.Fmt(12)), DecimalPlaces, ValueFormatter.FormatValue(_modelResults.FFProb, _modelResults.Fmt(8)), DecimalPlaces, ValueFormatter.FormatValue(_alphaValue, _modelResults.Fmt(8)), DecimalPlaces, _header)
             ' The error row shows the unexplained share, 1 - R².
             If _modelResults.RSquare >= 0 Then
                 _rowValues(3) = ValueFormatter.FormatValue(1.0# - _modelResults.RSquare, _modelResults.Fmt(2))

@@ -47,8 +47,8 @@ Partial Friend NotInheritable Class ReportBuilder5
 			Call ReportPrinter.WriteTitle2(StringTable.GetString(865479),0, _header )
 			Call ReportPrinter.WriteBlankLine( _header)
 			Call ReportPrinter.ApplyTabStops(ttl,_header)
-			Call ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(863256), 0, StringTable.GetString(863256), 0, StringTable.GetString(863256), 0, StringTable.GetString(853160), 0, StringTable.GetString(853160), 0, StringTable.GetString(853160), 0, _header)
-			Call ReportPrinter.Invoke(StringTable.GetString(951465), 0, StringTable.GetString(650404), 0, StringTable.GetString(799438), 0, StringTable.GetString(845474), 0, StringTable.GetString(650404), 0, StringTable.GetString(799438), 0, StringTable.GetString(845474), 0, _header)
+			Call ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(863256), 0, StringTable.GetString(863256), 0, StringTable.GetString(863256), 0, StringTable.GetString(853160), 0, StringTable.GetString(853160), 0, StringTable.GetString(853160), 0, _header)
+			Call ReportPrinter.WriteRow(StringTable.GetString(951465), 0, StringTable.GetString(650404), 0, StringTable.GetString(799438), 0, StringTable.GetString(845474), 0, StringTable.GetString(650404), 0, StringTable.GetString(799438), 0, StringTable.GetString(845474), 0, _header)
 			Call ReportPrinter.ApplyFormatting(_header,0,0)
 		End If
 		_linesOnPage = _linesOnPage + 1

@@ -20,9 +20,9 @@ Partial Friend NotInheritable Class ReportBuilder5
 		' The title is set with _rulers(1) tabs; the table switches to the locally built R0 only
 		' after it.
 		ReportPrinter.ApplyTabStops(R0, _header)
-		ReportPrinter.WriteCells(StringTable.GetString(556896), 0, StringTable.GetString(119935), 0, StringTable.GetString(1164001), 0, "", 0, "", 0, "", 0, "", 0, _header)
-		ReportPrinter.WriteCells(StringTable.GetString(556896), 0, StringTable.GetString(119935), 0, StringTable.GetString(1164016), 0, StringTable.GetString(799926), 0, StringTable.GetString(204463), 0, "", 0, "", 0, _header)
-		ReportPrinter.WriteCells(StringTable.GetString(799228), 0, StringTable.GetString(797856), 0, StringTable.GetString(830514), 0, StringTable.GetString(799939), 0, StringTable.GetString(800021), 0, StringTable.GetString(799438), 0, StringTable.GetString(817308), 0, _header)
+		ReportPrinter.WriteRow(StringTable.GetString(556896), 0, StringTable.GetString(119935), 0, StringTable.GetString(1164001), 0, "", 0, "", 0, "", 0, "", 0, _header)
+		ReportPrinter.WriteRow(StringTable.GetString(556896), 0, StringTable.GetString(119935), 0, StringTable.GetString(1164016), 0, StringTable.GetString(799926), 0, StringTable.GetString(204463), 0, "", 0, "", 0, _header)
+		ReportPrinter.WriteRow(StringTable.GetString(799228), 0, StringTable.GetString(797856), 0, StringTable.GetString(830514), 0, StringTable.GetString(799939), 0, StringTable.GetString(800021), 0, StringTable.GetString(799438), 0, StringTable.GetString(817308), 0, _header)
 		ReportPrinter.ApplyFormatting(_header, 0, 0)
 		_rowValues = New Object(8) {}
 		' The intercept row appears only when the model has an intercept, so its df is always 1.
@@ -52,7 +52,7 @@ Partial Friend NotInheritable Class ReportBuilder5
 		Else
 			_rowValues(3) = ""
 		End If
-        ReportPrinter.WriteCells(_captions(19), 0, _model.NAX, _sectionNumber, _rowValues(3), _sectionNumber, ValueFormatter.FormatValue(_model.SSModel, _model.Fmt(6)), _sectionNumber, ValueFormatter.FormatValue(_model.MSModel, _model.Fmt(6)), _sectionNumber, ValueFormatter.FormatValue(_model.FRatio, _model.Fmt(12)), _sectionNumber, ValueFormatter.FormatValue(_model.FFProb, _model.Fmt(8)), _sectionNumber, _header)
+        ReportPrinter.WriteRow(_captions(19), 0, _model.NAX, _sectionNumber, _rowValues(3), _sectionNumber, ValueFormatter.FormatValue(_model.SSModel, _model.Fmt(6)), _sectionNumber, ValueFormatter.FormatValue(_model.MSModel, _model.Fmt(6)), _sectionNumber, ValueFormatter.FormatValue(_model.FRatio, _model.Fmt(12)), _sectionNumber, ValueFormatter.FormatValue(_model.FFProb, _model.Fmt(8)), _sectionNumber, _header)
 
 		' The error row shows the unexplained share 1 - R², e.g. R² = 0.8 gives 0.2.
 		If _model.RSquare >= 0 Then

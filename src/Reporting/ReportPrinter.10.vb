@@ -221,11 +221,18 @@ Partial Module ReportPrinter
         [Default] = 0
         Compact = 1
         Wide = 2
+        ''' <summary>Paper sizes (ReportSettings.PaperSize) share this enum.</summary>
+        Letter = 0
+        Legal = 1
+        A4 = 2
     End Enum
 
     Public Enum AlignmentKind
         Hidden = 0
         Shown = 1
+        ''' <summary>Page orientations (ReportSettings.PageOrientation) share this enum.</summary>
+        Portrait = 0
+        Landscape = 1
     End Enum
 End Module
 End Namespace

@@ -14,6 +14,8 @@ Imports FarPoint.Win.Spread.Model
 
 Namespace Reporting
 Partial Module ReportPrinter
+    ''' <summary>The escape marker a row may carry; a row of only tabs, spaces and markers prints blank.</summary>
+    Private Const Esc As String = ChrW(27)
 
     Public Sub WriteStyledText(ByVal s1 As String, ByVal Fi As ReportTypes.CellKind, ByVal NewLine As Boolean)
         AppendStyledText(s1, Fi, NewLine)

@@ -15,9 +15,9 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
 			ReportPrinter.WriteSection(StringTable.GetString(636931), 0, HeData)
 			ReportPrinter.WriteBlankLine(HeData)
 
-			ReportPrinter.Invoke("", 0, StringTable.GetString(683996), 0, "", 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, "", 0, "", 0, StringTable.GetString(962683), 0, HeData)
-			ReportPrinter.Invoke(StringTable.GetString(797597), 0, StringTable.GetString(204463), 0, "", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(799954), 0, StringTable.GetString(962660), 0, HeData)
-			ReportPrinter.Invoke(StringTable.GetString(797620), 0, StringTable.GetString(804633), 0, StringTable.GetString(463142), 0, StringTable.GetString(800643), 0, StringTable.GetString(800643), 0, StringTable.GetString(797856), 0, StringTable.GetString(799963), 0, _defaultLabel, 0, HeData)
+			ReportPrinter.WriteRow("", 0, StringTable.GetString(683996), 0, "", 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, "", 0, "", 0, StringTable.GetString(962683), 0, HeData)
+			ReportPrinter.WriteRow(StringTable.GetString(797597), 0, StringTable.GetString(204463), 0, "", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(799954), 0, StringTable.GetString(962660), 0, HeData)
+			ReportPrinter.WriteRow(StringTable.GetString(797620), 0, StringTable.GetString(804633), 0, StringTable.GetString(463142), 0, StringTable.GetString(800643), 0, StringTable.GetString(800643), 0, StringTable.GetString(797856), 0, StringTable.GetString(799963), 0, _defaultLabel, 0, HeData)
 
 			ReportPrinter.ApplyFormatting(HeData, 0, 0)
 
@@ -69,7 +69,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
 			_cellValues(6) = StringTable.GetString(199621)
 			TieCount = 0
 		End If
-		ReportPrinter.Invoke(_cellValues(1), 0, _cellValues(4), Offset2, _cellValues(8), Offset2, _cellValues(2), 0, _cellValues(3), 0, _cellValues(5), Offset2, _cellValues(7), Offset2, _cellValues(6), Offset2, HeData)
+		ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(4), Offset2, _cellValues(8), Offset2, _cellValues(2), 0, _cellValues(3), 0, _cellValues(5), Offset2, _cellValues(7), Offset2, _cellValues(6), Offset2, HeData)
 
 		'-------------------------------------------------------------------------------
 		If _columns(1).ColumnMeasure.Count > 0 And _columns(2).ColumnMeasure.Count > 0 And Not (Chi = 0) Then

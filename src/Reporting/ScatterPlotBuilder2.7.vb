@@ -25,8 +25,8 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
             Case 1 : TitleText = StringTable.GetString(1172356)
             Case Else : TitleText = StringTable.GetString(352842)
         End Select
-        ReportPrinter.WriteCells("", 0, StringTable.GetString(1072040), 0, "", 0, StringTable.GetString(568862), 0, StringTable.GetString(1072150), 0, StringTable.GetString(827985), 0, StringTable.GetString(958920), 0, _reportTable)
-        ReportPrinter.WriteCells(StringTable.GetString(553675), 0, _variableNames(1), 0, TitleText, 0, TitleText, 0, StringTable.GetString(57007), 0, StringTable.GetString(57007), 0, StringTable.GetString(57007), 0, _reportTable)
+        ReportPrinter.WriteRow("", 0, StringTable.GetString(1072040), 0, "", 0, StringTable.GetString(568862), 0, StringTable.GetString(1072150), 0, StringTable.GetString(827985), 0, StringTable.GetString(958920), 0, _reportTable)
+        ReportPrinter.WriteRow(StringTable.GetString(553675), 0, _variableNames(1), 0, TitleText, 0, TitleText, 0, StringTable.GetString(57007), 0, StringTable.GetString(57007), 0, StringTable.GetString(57007), 0, _reportTable)
         ReportPrinter.ApplyFormatting(_reportTable, 0, 0)
         ReDim Gradient(CaseCount)
         For _pointIndex = 1 To EndRow
@@ -100,7 +100,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
             End If
             ' The observed value (slot 4) is written before the linear predictor (slot 3),
             ' matching the header column order.
-            ReportPrinter.WriteCells(_rowValues(1), ColumnWidth, _rowValues(2), ColumnWidth, _rowValues(4), ColumnWidth, _rowValues(3), ColumnWidth, _rowValues(5), ColumnWidth, _rowValues(6), ColumnWidth, _rowValues(7), ColumnWidth, _reportTable)
+            ReportPrinter.WriteRow(_rowValues(1), ColumnWidth, _rowValues(2), ColumnWidth, _rowValues(4), ColumnWidth, _rowValues(3), ColumnWidth, _rowValues(5), ColumnWidth, _rowValues(6), ColumnWidth, _rowValues(7), ColumnWidth, _reportTable)
         Next _pointIndex
         ReportPrinter.WriteBlankLine(_reportTable)
     End Sub

@@ -53,11 +53,11 @@ Partial Friend NotInheritable Class ZinbReportWriter
 
 				' d.CcStr is inserted into the last two headings, which sit above the limit
 				' columns.
-				ReportPrinter.Invoke(StringTable.GetString(198178), 0, StringTable.GetString(198178), 0, StringTable.GetString(1341745), 0, StringTable.GetString(1341760), 0, StringTable.GetString(1327717), 0, StringTable.GetString(671772), 0, StringTable.GetString(416322) & d.CcStr & StringTable.GetString(29085), 0, StringTable.GetString(416393) & d.CcStr & StringTable.GetString(29085), 0, Report)
+				ReportPrinter.WriteRow(StringTable.GetString(198178), 0, StringTable.GetString(198178), 0, StringTable.GetString(1341745), 0, StringTable.GetString(1341760), 0, StringTable.GetString(1327717), 0, StringTable.GetString(671772), 0, StringTable.GetString(416322) & d.CcStr & StringTable.GetString(29085), 0, StringTable.GetString(416393) & d.CcStr & StringTable.GetString(29085), 0, Report)
 
-				ReportPrinter.Invoke(StringTable.GetString(198178), 0, YName, 0, StringTable.GetString(1073951), 0, StringTable.GetString(1341779), 0, StringTable.GetString(1341794), 0, StringTable.GetString(1341817), 0, StringTable.GetString(1341842), 0, StringTable.GetString(1341842), 0, Report)
+				ReportPrinter.WriteRow(StringTable.GetString(198178), 0, YName, 0, StringTable.GetString(1073951), 0, StringTable.GetString(1341779), 0, StringTable.GetString(1341794), 0, StringTable.GetString(1341817), 0, StringTable.GetString(1341842), 0, StringTable.GetString(1341842), 0, Report)
 
-				ReportPrinter.Invoke(StringTable.GetString(553675), 0, StringTable.GetString(1072033), 0, StringTable.GetString(1341863), 0, StringTable.GetString(1341878), 0, StringTable.GetString(1341889), 0, StringTable.GetString(1341912), 0, StringTable.GetString(1341931), 0, StringTable.GetString(1341931), 0, Report)
+				ReportPrinter.WriteRow(StringTable.GetString(553675), 0, StringTable.GetString(1072033), 0, StringTable.GetString(1341863), 0, StringTable.GetString(1341878), 0, StringTable.GetString(1341889), 0, StringTable.GetString(1341912), 0, StringTable.GetString(1341931), 0, StringTable.GetString(1341931), 0, Report)
 
 				ReportPrinter.ApplyFormatting(Report, 0, 0)
 
@@ -82,7 +82,7 @@ Partial Friend NotInheritable Class ZinbReportWriter
 				_rowValues(7) = ValueFormatter.FormatNumber(ColumnWidth, Minus, NumberFormats(9))
 				_rowValues(8) = ValueFormatter.FormatNumber(ColumnWidth, Plus, NumberFormats(9))
 			End With
-			ReportPrinter.Invoke(_rowValues(1), CellSpacing, _rowValues(2), CellSpacing, _rowValues(3), CellSpacing, _rowValues(4), CellSpacing, _rowValues(5), CellSpacing, _rowValues(6), CellSpacing, _rowValues(7), CellSpacing, _rowValues(8), CellSpacing, Report)
+			ReportPrinter.WriteRow(_rowValues(1), CellSpacing, _rowValues(2), CellSpacing, _rowValues(3), CellSpacing, _rowValues(4), CellSpacing, _rowValues(5), CellSpacing, _rowValues(6), CellSpacing, _rowValues(7), CellSpacing, _rowValues(8), CellSpacing, Report)
 
 			' Reaching PageLimit resets the counter, so the next row starts a new page with fresh
 			' headings.
@@ -161,15 +161,15 @@ Partial Friend NotInheritable Class ZinbReportWriter
 				ReportPrinter.ApplyFormatting(Report, 1, 1)
 				ReportPrinter.WriteTitle2(StringTable.GetString(1072047) & ValueFormatter.FormatValue(d.Exposure, NumberFormats(7)), 0, Report)
 				ReportPrinter.WriteBlankLine(Report)
-				ReportPrinter.Invoke("", 0, StringTable.GetString(180489), 0, StringTable.GetString(1072114), 0, StringTable.GetString(1072114), 0, StringTable.GetString(1072114), 0, StringTable.GetString(1072114), 0, StringTable.GetString(1072114), 0, Report)
-				ReportPrinter.Invoke("", 0, StringTable.GetString(654168), 0, StringTable.GetString(1072133), 0, StringTable.GetString(1072133), 0, StringTable.GetString(1072133), 0, StringTable.GetString(1072133), 0, StringTable.GetString(1072133), 0, Report)
+				ReportPrinter.WriteRow("", 0, StringTable.GetString(180489), 0, StringTable.GetString(1072114), 0, StringTable.GetString(1072114), 0, StringTable.GetString(1072114), 0, StringTable.GetString(1072114), 0, StringTable.GetString(1072114), 0, Report)
+				ReportPrinter.WriteRow("", 0, StringTable.GetString(654168), 0, StringTable.GetString(1072133), 0, StringTable.GetString(1072133), 0, StringTable.GetString(1072133), 0, StringTable.GetString(1072133), 0, StringTable.GetString(1072133), 0, Report)
 
 				' Heading slots past NumECnts stay Nothing, so those columns are left blank.
 				ReDim _rowValues(5)
 				For i = 1 To 5
 					If i <= d.NumECnts Then _rowValues(i) = d.ECnt(i)
 				Next
-				ReportPrinter.Invoke(StringTable.GetString(553675), 0, StringTable.GetString(942393), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, Report)
+				ReportPrinter.WriteRow(StringTable.GetString(553675), 0, StringTable.GetString(942393), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, Report)
 
 				ReportPrinter.ApplyFormatting(Report, 0, 0)
 			End If
@@ -229,7 +229,7 @@ Partial Friend NotInheritable Class ZinbReportWriter
 					Next
 				End If
 			End With
-			ReportPrinter.Invoke(_rowValues(1), CellSpacing, _rowValues(2), CellSpacing, _rowValues(3), CellSpacing, _rowValues(4), CellSpacing, _rowValues(5), CellSpacing, _rowValues(6), CellSpacing, _rowValues(7), CellSpacing, Report)
+			ReportPrinter.WriteRow(_rowValues(1), CellSpacing, _rowValues(2), CellSpacing, _rowValues(3), CellSpacing, _rowValues(4), CellSpacing, _rowValues(5), CellSpacing, _rowValues(6), CellSpacing, _rowValues(7), CellSpacing, Report)
 
 			If _linesOnPage = ReportSettings.PageLayout.PageLimit Or Row = d.Mdl(0).NumRows.Total Then
 				_linesOnPage = 0
