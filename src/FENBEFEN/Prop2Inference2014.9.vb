@@ -106,7 +106,7 @@ Partial Public NotInheritable Class Prop2Inference2014
 			End Select
 		End If
 
-		MatrixPrinter.Render(d, _heModel)
+		MatrixPrinter.PrintMatrixData(d, _heModel)
 	End Sub
 
 	Private Sub ComposeReport()

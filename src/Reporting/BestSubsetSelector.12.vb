@@ -82,7 +82,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
         PrintFormat.DataRuler = Rulers(8)
         PrintFormat.RowsPerCell = 1
         PrintFormat.UnderlineNextToLast = 0
-        MatrixPrinter.Matrix(PrintFormat, CellValues, Report)
+        MatrixPrinter.PrintMatrix(PrintFormat, CellValues, Report)
     End Sub
 
     Private Sub BuildFooter()

@@ -144,7 +144,7 @@ Partial Friend NotInheritable Class CurveFitter
 
         'Print covariants
         ReportSettings.PageLayout.OutputWidth = 4 + FitSettings.FPT.NumParms
-        MatrixPrinter.InitPrinter(MatrixPrintMode)
+        MatrixPrinter.ResetPrintType(MatrixPrintMode)
         MatrixPrintMode.Page = TableFormat.Ptt
         MatrixPrintMode.SectionTitle = StringTable.GetString(1074129)
         MatrixPrintMode.Dbl = PrintMode
@@ -166,7 +166,7 @@ Partial Friend NotInheritable Class CurveFitter
         MatrixPrintMode.LabelRuler = RulerTypes(5)
         MatrixPrintMode.DataRuler = RulerTypes(6)
 
-        MatrixPrinter.PrintMatrix2(0, MatrixPrintMode, CovarianceMatrix, ParamLabels, ParamLabels, ParamLabels, TableFormat)
+        MatrixPrinter.PrintMatrix(0, MatrixPrintMode, CovarianceMatrix, ParamLabels, ParamLabels, ParamLabels, TableFormat)
 
         ReportPrinter.WriteBlankLine(TableFormat)
     End Sub

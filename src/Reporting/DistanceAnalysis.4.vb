@@ -128,7 +128,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
         Next _rowCursor
 
         ' If the parameter is ByRef, the parentheses pass a copy, so _itemCount cannot be changed.
-        MatrixPrinter.Decompose((_itemCount), 1, _centeredMatrix, _eigenValues, _eigenVectors)
+        MatrixPrinter.ComputeEigenDecomposition((_itemCount), 1, _centeredMatrix, _eigenValues, _eigenVectors)
         ProgressReporter.DoEvents2()
 
         ComputeBounds()

@@ -912,8 +912,143 @@ Restart:
             Next k3
             pt.Page = he.Ptt
 
-            PrintFormattedTable(pt, extra, table, he)
+            PrintMatrix(pt, extra, table, he)
 
+        End Sub
+
+        ''' <summary>
+        ''' Prints a grid laid out as FillMatrixCells lays it: rows 0 and 1 hold the column headings,
+        ''' column 0 the row headings, the data start at row 2, and the last column holds the totals
+        ''' unless SkipTotal is set. Columns go out MaxColumns at a time on the caller's rulers or,
+        ''' with MaxColumns 0, as many as LayoutColumnRulers fits on the page; rows go out MaxRows at a
+        ''' time when MaxRows is set. Every chunk repeats the title, headings and row headings.
+        ''' </summary>
+        Public Sub PrintMatrix(ByRef pt As MatPrintType, ByRef extra As MatPrintExtraType, ByRef table As Object(,), ByRef he As ReportTypes.HeType)
+            Dim widths() As Single
+            Dim cornerRuler As ReportTypes.RulerType
+            Dim labelShift As Integer = If(extra.NumRowLabels > 0, 1, 0)
+            Dim totalCol As Integer = If(pt.SkipTotal = 0, table.GetUpperBound(1), 0)
+            Dim dataCols As Integer = table.GetUpperBound(1) - If(totalCol > 0, 1, 0)
+            Dim lastRow As Integer = table.GetUpperBound(0)
+            Dim first, last, rowStart, row, col As Integer
+            Dim widest As Single
+            Dim segment As String = ""
+            ' The grid may hold unused rows below the totals; they are not printed.
+            If pt.NumRows > 0 Then lastRow = Math.Min(lastRow, pt.NumRows * Math.Max(1, pt.RowsPerCell) + 1 + If(totalCol > 0, Math.Max(1, pt.RowsPerCell), 0))
+            Dim rowsPerChunk As Integer = If(pt.MaxRows > 0, pt.MaxRows, Math.Max(1, lastRow - 1))
+
+            MeasureColumnWidths(widths, table, extra.NumRowLabels, extra.RowLabels, extra.RowLabelsTitle0, extra.RowLabelsTitle1, pt.BoldColumnLabels <> 0, pt.BoldHeaders <> 0, True, pt.IgnoreColumnHeaderWidths <> 0)
+            ' Even gives every data column the widest data width; Custom takes the given widths.
+            For col = 1 To dataCols
+                widest = Math.Max(widest, widths(col + labelShift))
+            Next col
+            For col = 1 To dataCols
+                If extra.ColumnWidthType = ColumnWidthMode.Even Then widths(col + labelShift) = widest
+                If extra.ColumnWidthType = ColumnWidthMode.Custom AndAlso extra.CustomColumnWidths IsNot Nothing AndAlso col <= extra.CustomColumnWidths.GetUpperBound(0) Then widths(col + labelShift) = extra.CustomColumnWidths(col)
+            Next col
+
+            he.FirstSectionTitle = 1
+            For rowStart = 2 To lastRow Step rowsPerChunk
+                first = 1
+                Do
+                    If pt.MaxColumns > 0 Then
+                        last = Math.Min(dataCols, first + pt.MaxColumns - 1)
+                    Else
+                        last = dataCols
+                        LayoutColumnRulers(first, last, widths, pt.LabelRuler, cornerRuler, pt, table, extra.NumRowLabels, extra.RowLabels)
+                        pt.DataRuler = CType(pt.LabelRuler.Clone(), ReportTypes.RulerType)
+                    End If
+
+                    he.TitleRuler = pt.LabelRuler
+                    he.Ptt = pt.Page
+                    ReportPrinter.WriteTitleBlock(he)
+                    ReportPrinter.ApplyTabStops(pt.LabelRuler, he)
+                    ReportPrinter.ApplyFormatting(he, 1, 1)
+                    If extra.NotInTree Then
+                        ReportPrinter.WriteCells(pt.SectionTitle, 0, he)
+                    Else
+                        ReportPrinter.WriteSectionHeader(pt.SectionTitle, pt.SectionTreeTitleAdd, 0, he)
+                    End If
+                    If pt.SkipBlankLineAfterTitle = 0 Then ReportPrinter.WriteBlankLine(he)
+                    ReportPrinter.ApplyFormatting(he, 0, 0)
+
+                    ' The column heading is centred over the data columns of this chunk.
+                    If pt.ColumnHeading > "" Then
+                        ComputeCenterRuler(first, last, widths, extra.NumRowLabels, pt.LabelRuler, cornerRuler, pt)
+                        ReportPrinter.ApplyTabStops(cornerRuler, he)
+                        ReportPrinter.AppendStyledSegment(ReportPrinter.CellKind.OneAndHalf, segment, "", 0, he)
+                        ReportPrinter.AppendStyledSegment(ReportPrinter.CellKind.Double, segment, pt.ColumnHeading, 0, he)
+                    End If
+                    ReportPrinter.ApplyTabStops(pt.LabelRuler, he)
+                    If pt.HideColumnHeaders = 0 Then
+                        For row = If(pt.NumHeaders = 2, 0, 1) To 1
+                            he.Bold = pt.BoldHeaders
+                            he.Underline = If(row = 1, pt.UnderlineHeaders, 0)
+                            WriteMatrixRow(pt, extra, table, row, first, last, totalCol, he)
+                        Next row
+                        he.Bold = 0
+                        he.Underline = 0
+                    End If
+                    ReportPrinter.ApplyTabStops(pt.DataRuler, he)
+                    For row = rowStart To Math.Min(lastRow, rowStart + rowsPerChunk - 1)
+                        If (row Mod 10) = 0 Then ProgressReporter.DoEvents2()
+                        ' The row above the totals is underlined when asked for.
+                        he.Underline = If(pt.UnderlineNextToLast <> 0 AndAlso totalCol > 0 AndAlso row = pt.NumRows * Math.Max(1, pt.RowsPerCell) + 1, -1, 0)
+                        WriteMatrixRow(pt, extra, table, row, first, last, totalCol, he)
+                    Next row
+                    he.Underline = 0
+
+                    If pt.Footer1 > "" Then ReportPrinter.WriteCells(pt.Footer1, 0, he)
+                    If pt.Footer2 > "" Then ReportPrinter.WriteCells(pt.Footer2, 0, he)
+                    If pt.Footer3 > "" Then ReportPrinter.WriteCells(pt.Footer3, 0, he)
+                    If pt.Footer4 > "" Then ReportPrinter.WriteCells(pt.Footer4, 0, he)
+                    first = last + 1
+                    If first <= dataCols Or rowStart + rowsPerChunk <= lastRow Then ReportPrinter.InsertPageBreakIfNeeded(he)
+                Loop While first <= dataCols
+            Next rowStart
+        End Sub
+
+        ''' <summary>
+        ''' A grid laid out as FillMatrixCells lays it, with no row labels beside the row headings.
+        ''' </summary>
+        Public Sub PrintMatrix(ByRef pt As MatPrintType, ByRef table As Object(,), ByRef he As ReportTypes.HeType)
+            Dim extra As MatPrintExtraType
+            PrintMatrix(pt, extra, table, he)
+        End Sub
+
+        ''' <summary>
+        ''' Writes grid row r: its row heading, the row label of its table (heading rows take the
+        ''' label titles), columns first to last formatted by ColFormat, and the total.
+        ''' </summary>
+        Private Sub WriteMatrixRow(ByRef pt As MatPrintType, ByRef extra As MatPrintExtraType, ByRef table As Object(,), ByVal r As Integer, ByVal first As Integer, ByVal last As Integer, ByVal totalCol As Integer, ByRef he As ReportTypes.HeType)
+            Dim cells As New List(Of Object)
+            Dim label As Integer = ((r - 2) Mod Math.Max(1, pt.RowsPerCell)) + 1
+            Dim segment As String = ""
+            Dim value As Object
+            Dim col As Integer
+            cells.Add(table(r, 0))
+            If extra.NumRowLabels > 0 Then
+                If r < 2 Then
+                    cells.Add(If(r = 0, extra.RowLabelsTitle0, extra.RowLabelsTitle1))
+                Else
+                    cells.Add(If(label <= extra.NumRowLabels, extra.RowLabels(label), ""))
+                End If
+            End If
+            For col = first To last
+                value = table(r, col)
+                If r >= 2 AndAlso pt.ColFormat IsNot Nothing AndAlso col - first + 1 <= pt.ColFormat.GetUpperBound(0) AndAlso IsNumeric(value) Then
+                    If pt.ColFormat(col - first + 1) > "" Then value = ValueFormatter.FormatValue(value, pt.ColFormat(col - first + 1))
+                End If
+                cells.Add(value)
+            Next col
+            If totalCol > 0 Then cells.Add(table(r, totalCol))
+            For col = 0 To cells.Count - 1
+                If he.Underline <> 0 Then
+                    ReportPrinter.ApplyStyleSegment(If(col = cells.Count - 1, ReportPrinter.CellKind.Double, ReportPrinter.CellKind.OneAndHalf), segment, cells(col), pt.Dbl, he)
+                Else
+                    ReportPrinter.AppendStyledSegment(If(col = cells.Count - 1, ReportPrinter.CellKind.Double, ReportPrinter.CellKind.OneAndHalf), segment, cells(col), pt.Dbl, he)
+                End If
+            Next col
         End Sub
 
         'Main public table printing routine

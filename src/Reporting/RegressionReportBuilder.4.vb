@@ -191,7 +191,7 @@ Namespace Reporting
             NoteWriter.AppendText(MainPanel.RichTextBox_Notes, Messages(16))
 
             For PlotIndex = 1 To TargetIndex
-                MatrixPrinter.MapToBlockIndex(PlotIndex, PlotIndex, LabelCount, HeaderRow)
+                Global.Reporting.MatrixPrinter.MapToBlockIndex(PlotIndex, PlotIndex, LabelCount, HeaderRow)
                 ' Yields to the UI every 50 variables so long runs stay responsive.
                 If PlotIndex Mod 50 = 0 Then
                     ProgressReporter.DoEvents2()
@@ -204,8 +204,8 @@ Namespace Reporting
                 ColumnWeights(PlotIndex) = HalfWidth
 
                 For TempIndex = PlotIndex To TargetIndex
-                    MatrixPrinter.MapToBlockIndex(PlotIndex, TempIndex, RowInner, ColumnInner)
-                    MatrixPrinter.MapToBlockIndex(TempIndex, TempIndex, CountB, CountA)
+                    Global.Reporting.MatrixPrinter.MapToBlockIndex(PlotIndex, TempIndex, RowInner, ColumnInner)
+                    Global.Reporting.MatrixPrinter.MapToBlockIndex(TempIndex, TempIndex, CountB, CountA)
                     ' Divisor takes only the last diagonal entry.
                     If PlotIndex = TargetIndex And TempIndex = TargetIndex Then
                         Divisor = CorrelationMatrix(RowInner, ColumnInner)
@@ -247,7 +247,7 @@ Namespace Reporting
             ReDim Weights(MaxIndex)
             ReDim DesignMatrix(MaxIndex, MaxIndex)
 
-            MatrixPrinter.ComputeEigenDecomposition(MaxIndex, 1, DataMatrix, Weights, DesignMatrix)
+            Global.Reporting.MatrixPrinter.ComputeEigenDecomposition(MaxIndex, 1, DataMatrix, Weights, DesignMatrix)
 
             For RowCursor = 1 To MaxIndex
                 ' Rounding can leave small negative eigenvalues; they are clipped to zero, and
@@ -321,7 +321,7 @@ Namespace Reporting
             ProgressReporter.DoEvents2()
 
             For RowCursor = 1 To TargetIndex
-                MatrixPrinter.MapToBlockIndex(RowCursor, RowCursor, RowIndex, ColumnIndex)
+                Global.Reporting.MatrixPrinter.MapToBlockIndex(RowCursor, RowCursor, RowIndex, ColumnIndex)
                 ' A diagonal entry below Epsilon means the variable has no variance, so it cannot
                 ' be correlated.
                 If CorrelationMatrix(RowIndex, ColumnIndex) < ReportSettings.Epsilon Then
@@ -333,11 +333,11 @@ Namespace Reporting
 
             ProgressReporter.DoEvents2()
 
-            MatrixPrinter.MapToBlockIndexChecked(TargetIndex, TargetIndex, ColumnStartPosition, SubtotalRows)
+            Global.Reporting.MatrixPrinter.MapToBlockIndexChecked(TargetIndex, TargetIndex, ColumnStartPosition, SubtotalRows)
 
             ProgressReporter.DoEvents2()
 
-            MatrixPrinter.MapToBlockIndex(TargetIndex, TargetIndex, ResultRowCount, FinalRowCount)
+            Global.Reporting.MatrixPrinter.MapToBlockIndex(TargetIndex, TargetIndex, ResultRowCount, FinalRowCount)
 
         End Sub
 

@@ -9,7 +9,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
         Status = 0
         TitleSuffix = ""
 
-        MatrixPrinter.MapToBlockIndexChecked(VariableCount, (VariableCount), NumRowsDimension, MaxRowsIndex)
+        Global.Reporting.MatrixPrinter.MapToBlockIndexChecked(VariableCount, (VariableCount), NumRowsDimension, MaxRowsIndex)
         ReDim CorrelationMatrix(NumRowsDimension, MaxRowsIndex)
 
         ReDim ColumnMeans(VariableCount)
@@ -76,7 +76,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
                             ' symmetric matrix is filled. Those means are still the old ones,
                             ' which is why the mean update comes after this loop.
                             For InnerIndex = RowCursor To VariableCount
-                                MatrixPrinter.MapToBlockIndex(InnerIndex, RowCursor, RowInner, ColumnInner)
+                                Global.Reporting.MatrixPrinter.MapToBlockIndex(InnerIndex, RowCursor, RowInner, ColumnInner)
                                 CorrelationMatrix(RowInner, ColumnInner) = CorrelationMatrix(RowInner, ColumnInner) + DeltaTerm * (ValueBuffer(Factors(InnerIndex).Var.VarNo) - ColumnMeans(InnerIndex))
                             Next InnerIndex
                         Else
