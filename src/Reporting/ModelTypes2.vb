@@ -6,9 +6,9 @@ Namespace Reporting
         ''' Three Doubles held by value; copying a ChipResult copies Position too.
         ''' </summary>
         Public Structure CoordinateTriple
-            Dim X As Double
-            Dim Y As Double
-            Dim Z As Double
+            Dim Estimate As Double
+            Dim StdError As Double
+            Dim Variance As Double
         End Structure
 
         Public Structure SpotEntry

@@ -811,16 +811,22 @@ Partial Module ScatterPlots
         Dim Label As String
         Dim NumDataPoints As Integer
         Dim XMinMax As CategoryModels.MinMaxType
-        Dim XYData() As Double
+        Dim XYData() As LinePlotPointType
         Dim YMinMax As CategoryModels.MinMaxType
     End Structure
 
     <Serializable()> Structure LinePlotLineDataType
-        Dim Groups() As PoissonModels.WeibullGroupType
+        Dim Groups() As LinePlotDataType
         Dim NumGroups As Integer
     End Structure
 
+    ''' <summary>One point of a line plot: censor 1 marks a censored time drawn as a tick.</summary>
     <Serializable()> Structure LinePlotPointType
+        Dim X As Double
+        Dim Y As Double
+        Dim Lower As Double
+        Dim Upper As Double
+        Dim Censor As Integer
     End Structure
 
     <Serializable()> Structure LineStructure : Implements ICloneable

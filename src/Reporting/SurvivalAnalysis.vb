@@ -1414,19 +1414,19 @@ PastLoop1:
                             End If
                             ' Each failure adds two points at the same time, the level before and
                             ' the level after, so the curve drops vertically.
-                            PlotWriter.AddPlotDataPoint(.Time, ST, Lower, Upper, 0, Old)
+                            PlotWriter.AddPoint(.Time, ST, Lower, Upper, 0, Old)
                             ST = .ST.Value
                             Upper = .ST.Upper
                             Lower = .ST.Lower
-                            PlotWriter.AddPlotDataPoint(.Time, ST, Lower, Upper, 0, Old)
+                            PlotWriter.AddPoint(.Time, ST, Lower, Upper, 0, Old)
                         Else
                             ' A censored row tied with the last failure time is drawn at the level
                             ' before that drop; other censored rows are drawn at the current
                             ' level. Censor flag 1 marks these points, and their limits are 0.
                             If .Time = OldTime Then
-                                PlotWriter.AddPlotDataPoint(.Time, TodayOld, 0, 0, 1, Old)
+                                PlotWriter.AddPoint(.Time, TodayOld, 0, 0, 1, Old)
                             Else
-                                PlotWriter.AddPlotDataPoint(.Time, ST, 0, 0, 1, Old)
+                                PlotWriter.AddPoint(.Time, ST, 0, 0, 1, Old)
                             End If
                         End If
                     End If
@@ -1436,7 +1436,7 @@ PastLoop1:
             ' carried flat to it. This is skipped when at most one point exists.
             If Pw.Wg(Group).TMaxFail < Pw.Wg(Group).TMaxCensor Then
                 If Old.NumDataPoints > 1 Then
-                    PlotWriter.AddPlotDataPoint(Pw.Wg(Group).TMaxCensor, ST, Lower, Upper, 0, Old)
+                    PlotWriter.AddPoint(Pw.Wg(Group).TMaxCensor, ST, Lower, Upper, 0, Old)
                 End If
             End If
 
@@ -1446,7 +1446,7 @@ PastLoop1:
             ' stored time order.
             For I = Old.NumDataPoints To 1 Step -1
                 With Old.XYData(I)
-                    PlotWriter.AddPlotDataPoint(Pw.FlipCons - .X, .Y, .Lower, .Upper, .Censor, PLine)
+                    PlotWriter.AddPoint(Pw.FlipCons - .X, .Y, .Lower, .Upper, .Censor, PLine)
                 End With
             Next I
             ReDim Preserve PLine.XYData(PLine.NumDataPoints)

@@ -259,7 +259,7 @@ Module WeibullCalculator
                 m = 0
         End Select
         o = 0
-        PlotWriter.AddPlotPoint(o, r, m, n, 0, j)
+        PlotWriter.AddPoint(o, r, m, n, 0, j)
         Dim y As Integer
         For y = 1 To g.NumRows
             With i(y)
@@ -268,7 +268,7 @@ Module WeibullCalculator
                         Case 1
                             ' Two points at the same time, old value then new, draw a vertical
                             ' step; m is the lower band and n the upper.
-                            PlotWriter.AddPlotPoint(.Time, r, m, n, 0, j)
+                            PlotWriter.AddPoint(.Time, r, m, n, 0, j)
                             Select Case d
                                 Case PlotWriter.ChartState.Reliability
                                     r = .SurvivalCL(g.ConfidenceIndex).Value
@@ -279,7 +279,7 @@ Module WeibullCalculator
                                     n = .Hazard(g.ConfidenceIndex).Upper
                                     m = .Hazard(g.ConfidenceIndex).Lower
                             End Select
-                            PlotWriter.AddPlotPoint(.Time, r, m, n, 0, j)
+                            PlotWriter.AddPoint(.Time, r, m, n, 0, j)
                     End Select
                 End If
             End With
@@ -287,7 +287,7 @@ Module WeibullCalculator
         ' Extends the last level flat to the final censoring time when that comes after the last
         ' failure.
         If g.Groups(e).TMaxFail < g.Groups(e).TMaxCensor And j.NumDataPoints > 1 Then
-            PlotWriter.AddPlotPoint(g.Groups(e).TMaxCensor, r, m, n, 0, j)
+            PlotWriter.AddPoint(g.Groups(e).TMaxCensor, r, m, n, 0, j)
         End If
         ' Trims the array to the points actually written.
         ReDim Preserve j.XYData(j.NumDataPoints)
@@ -302,7 +302,7 @@ Module WeibullCalculator
         j.XMinMax.Max = g.XMax
         ReDim Preserve j.XYData(0)
         For m = 1 To e
-            PlotWriter.AddPlotPoint(i(0, d, m), i(2, d, m), j)
+            PlotWriter.AddPoint(i(0, d, m), i(2, d, m), j)
         Next m
         ReDim Preserve j.XYData(j.NumDataPoints)
     End Sub
