@@ -191,7 +191,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
         ' PROC_EXIT, so the cursor is restored here and the page display is not refreshed.
         If LayerItems(25).Mat(0) = 1 Then
             LayerItems(23).Mat(0) = Data.ReportData.OutModel
-            TableBuilder.PrintCode(23, Data.ReportData.OutModel, ParentPanel)
+            TableBuilder.SetPanelText(23, Data.ReportData.OutModel, ParentPanel)
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             Exit Sub
         End If

@@ -60,7 +60,7 @@ Namespace Reporting
                 If LevelCodes(Axis) > 0 Then
                     CellWriter.ReadRecord(Axis, Spacing, Values, Entries, Highlight)
                     For LetterCode = 1 To _options.FactorCount
-                        Ends(LetterCode) = TableBuilder.GetLevelIndex(Entries(_factors(LetterCode).Var.VarNo), LevelCounts(LetterCode), LetterCode, _factors(LetterCode).Var.DataType, Cells)
+                        Ends(LetterCode) = TableBuilder.FindValue(Entries(_factors(LetterCode).Var.VarNo), LevelCounts(LetterCode), LetterCode, _factors(LetterCode).Var.DataType, Cells)
                     Next
                     TableBuilder.ComputeWeightedSumOfModel(_options, Ends, IndexMap, Border)
                     TableBuilder.ComputeWeightedSumWithFirst(_options.FactorCount, Ends, Keys, Hatch)
@@ -72,7 +72,7 @@ Namespace Reporting
                     Marks(Border) = Marks(Border) + 1
                     For LetterCode = 1 To _options.FactorCount
                         If _factors(LetterCode).Fixed > -1 Then
-                            CurrentLevels(LetterCode) = TableBuilder.GetLevelIndex(Entries(_factors(LetterCode).Var.VarNo), LevelCounts(LetterCode), LetterCode, _factors(LetterCode).Var.DataType, Cells)
+                            CurrentLevels(LetterCode) = TableBuilder.FindValue(Entries(_factors(LetterCode).Var.VarNo), LevelCounts(LetterCode), LetterCode, _factors(LetterCode).Var.DataType, Cells)
                         End If
                     Next
                     ColumnCount = 0
@@ -143,14 +143,14 @@ Namespace Reporting
                     If LevelCodes(Axis) > 0 Then
                         CellWriter.ReadRecord(Axis, Spacing, Values, Entries, Highlight)
                         For LetterCode = 1 To _options.FactorCount
-                            Ends(LetterCode) = TableBuilder.GetLevelIndex(Entries(_factors(LetterCode).Var.VarNo), LevelCounts(LetterCode), LetterCode, _factors(LetterCode).Var.DataType, Cells)
+                            Ends(LetterCode) = TableBuilder.FindValue(Entries(_factors(LetterCode).Var.VarNo), LevelCounts(LetterCode), LetterCode, _factors(LetterCode).Var.DataType, Cells)
                         Next
                         TableBuilder.ComputeWeightedSumOfModel(_options, Ends, IndexMap, Border)
                         TableBuilder.ComputeWeightedSumWithFirst(_options.FactorCount, Ends, Keys, Hatch)
                         LevelCodes(Axis) = Hatch
                         For LetterCode = 1 To _options.FactorCount
                             If _factors(LetterCode).Fixed > -1 Then
-                                CurrentLevels(LetterCode) = TableBuilder.GetLevelIndex(Entries(_factors(LetterCode).Var.VarNo), LevelCounts(LetterCode), LetterCode, _factors(LetterCode).Var.DataType, Cells)
+                                CurrentLevels(LetterCode) = TableBuilder.FindValue(Entries(_factors(LetterCode).Var.VarNo), LevelCounts(LetterCode), LetterCode, _factors(LetterCode).Var.DataType, Cells)
                             End If
                         Next
                         ColumnCount = 0

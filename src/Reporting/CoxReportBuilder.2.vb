@@ -304,7 +304,7 @@ Namespace Reporting
             ' the page display.
             If _chartSeries(191).pDataValue(0) = 1 Then
                 _chartSeries(148).pDataValue(0) = _analysis.Report.OutModel
-                TableBuilder.UpdateModelText(148, _analysis.Report.OutModel, _panel)
+                TableBuilder.SetPanelText(148, _analysis.Report.OutModel, _panel)
                 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
                 Exit Sub
             End If

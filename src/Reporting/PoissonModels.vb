@@ -235,7 +235,7 @@ Partial Friend NotInheritable Class PoissonModels
         Dim VarP() As Double
     End Structure
 
-    <Serializable()> Public Structure BootDetailType
+    <Serializable()> Public Structure BootDetailType : Implements ICloneable
         Dim LCL() As Double
         Dim Max As Double
         Dim Mean As Double
@@ -244,6 +244,14 @@ Partial Friend NotInheritable Class PoissonModels
         Dim UCL() As Double
         Dim Value As Double
         Dim X() As Double
+
+        Friend Function Clone() As Object Implements System.ICloneable.Clone
+            Dim cloned As BootDetailType = Me
+            If LCL IsNot Nothing Then cloned.LCL = CType(LCL.Clone, Double())
+            If UCL IsNot Nothing Then cloned.UCL = CType(UCL.Clone, Double())
+            If X IsNot Nothing Then cloned.X = CType(X.Clone, Double())
+            Return cloned
+        End Function
     End Structure
 
     <Serializable()> Public Structure CensorRegType : Implements ICloneable

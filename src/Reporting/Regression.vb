@@ -326,6 +326,8 @@ Partial Module Regression
         Dim Dbl As Integer
         Dim Decision() As String
         Dim Det As Double
+        ''' <summary>Determinant of the X and Y sums of squares and products, for the confidence ellipse.</summary>
+        Dim DetXY As Double
         Dim df As Double
         Dim DFLOF As Double
         Dim DFT As Double
@@ -412,6 +414,9 @@ Partial Module Regression
         Dim SampleSize As Integer
         Dim SDX As Double
         Dim SDY As Double
+        Dim SXX As Double
+        Dim SXY As Double
+        Dim SYY As Double
         Dim SeBeta() As Double
         Dim Spearman As Double
         Dim SSE As Double
@@ -440,6 +445,8 @@ Partial Module Regression
         Dim YV As Integer
         Dim YVars() As Factors.FactorType
         Dim ZWarn As Integer
+        ''' <summary>The squared critical value that scales the confidence ellipse.</summary>
+        Dim t2 As Double
 
         ''' <summary>
         ''' A copy whose arrays can change on their own. Nested records are plain copies.
@@ -495,6 +502,7 @@ Partial Module Regression
         Dim DF() As Double
         Dim DfBetas() As Double
         Dim Dffits As Double
+        Dim EllipseLimits As ClusterModel.ConLimitType
         Dim Frequency As Double
         Dim FrequencyWeights As Double
         Dim Fval As Double

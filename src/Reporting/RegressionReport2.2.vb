@@ -191,7 +191,7 @@ Partial Friend NotInheritable Class RegressionReport2
             ' refresh are skipped.
             If _optionItems(246).Value(0) = 1 Then  'output model
                 _optionItems(245).Value(0) = .Mdl.OutModel
-                Call TableBuilder.SetOptionValue(245, .Mdl.OutModel, _panelForm)
+                Call TableBuilder.SetPanelText(245, .Mdl.OutModel, _panelForm)
                 Cursor.Current = System.Windows.Forms.Cursors.Default
                 Exit Sub
             End If

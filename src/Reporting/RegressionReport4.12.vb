@@ -82,7 +82,7 @@ Namespace Reporting
             ReportPrinter.ApplyTabStops(_rulers(13), HeTypeOutput)
             HeTypeOutput.FirstSectionTitle = 1
             ' Line1a is taken from _document, but the table is written to HeTypeOutput.
-            PatternCatalog.RenderTable(1, StringTable.GetString(642537), 1, 17, ColumnHeaders, 3, IterationCount, _rulers(1), _document.Ptt.Line1a, HeTypeOutput)
+            PatternCatalog.WriteTable(1, StringTable.GetString(642537), 1, 17, ColumnHeaders, 3, IterationCount, _rulers(1), _document.Ptt.Line1a, HeTypeOutput)
 
             ReportPrinter.WriteBlankLine(HeTypeOutput)
         End Sub 'FillHeaderSection

@@ -271,7 +271,7 @@ Partial Friend NotInheritable Class ReportBuilder13
         ' because Errx is not reached.
         If PlotSeriesList(191).ParagraphValues(0) = 1 Then
             PlotSeriesList(148).ParagraphValues(0) = Data.ModelType.OutModel
-            TableBuilder.SetPanelValue(148, Data.ModelType.OutModel, MainPanel)
+            TableBuilder.SetPanelText(148, Data.ModelType.OutModel, MainPanel)
             System.Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
             Exit Sub
         End If

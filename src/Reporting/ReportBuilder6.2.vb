@@ -288,7 +288,7 @@ Partial Friend NotInheritable Class ReportBuilder6
         ' procedure returns before fitting, without running the restore loop at L0.
         If _dataBlocks(246).Values(0) = 1 Then
             _dataBlocks(245).Values(0) = _regressionModel.Mdl.OutModel
-            TableBuilder.SetOptionText(245, _regressionModel.Mdl.OutModel, _panel)
+            TableBuilder.SetPanelText(245, _regressionModel.Mdl.OutModel, _panel)
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             Exit Sub
         End If

@@ -62,7 +62,7 @@ Namespace Reporting
                     ProgressReporter.DoEvents2()
                 End If
 
-                Indices06(1) = TableBuilder.LookupLevel(_cells(Number64), _dimensions(1), 1, _factors(1).Var.DataType, Grid04)
+                Indices06(1) = TableBuilder.FindValue(_cells(Number64), _dimensions(1), 1, _factors(1).Var.DataType, Grid04)
                 Indices11(1) = Indices06(1)
 
                 For Number107 = 1 To _dimensions(2)
@@ -149,7 +149,7 @@ Namespace Reporting
 
                 For Number64 = 1 To _rowCount
 
-                    Indices06(1) = TableBuilder.LookupLevel(_cells(Number64), _dimensions(1), 1, _factors(1).Var.DataType, Grid04)
+                    Indices06(1) = TableBuilder.FindValue(_cells(Number64), _dimensions(1), 1, _factors(1).Var.DataType, Grid04)
                     Indices11(1) = Indices06(1)
 
                     For Number107 = 1 To _dimensions(2)

@@ -106,7 +106,7 @@ Namespace Reporting
 
                         ' The group index depends only on the row, so it is found once and reused
                         ' for every column in that row.
-                        Indices06(1) = TableBuilder.FindLevelIndex(_cells(Number64), _dimensions(1), 1, _factors(1).Var.DataType, Grid04)
+                        Indices06(1) = TableBuilder.FindValue(_cells(Number64), _dimensions(1), 1, _factors(1).Var.DataType, Grid04)
 
                         For Number93 = 1 To _dimensions(2)
 
@@ -155,7 +155,7 @@ Namespace Reporting
                     Number63 = 0
                     For Number64 = 1 To _rowCount
 
-                        Indices06(1) = TableBuilder.FindLevelIndex(_cells(Number64), _dimensions(1), 1, _factors(1).Var.DataType, Grid04)
+                        Indices06(1) = TableBuilder.FindValue(_cells(Number64), _dimensions(1), 1, _factors(1).Var.DataType, Grid04)
 
                         For Number93 = 1 To _dimensions(2)
 

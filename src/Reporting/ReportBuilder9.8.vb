@@ -34,7 +34,7 @@ Partial Friend NotInheritable Class ReportBuilder9
             box.YMinMax.Min = 1.7E+308
             box.YMinMax.Max = -1.7E+308
             For Number64 = 1 To _rowCount
-                Indices06(1) = TableBuilder.FindLevel(_cells(Number64), _dimensions(1), 1, _factors(1).Var.DataType, Grid04)
+                Indices06(1) = TableBuilder.FindValue(_cells(Number64), _dimensions(1), 1, _factors(1).Var.DataType, Grid04)
                 Indices06(2) = 0
                 TableBuilder.ComputeWeightedSum(2, Indices06, Indices07, Number62)
                 For Number93 = 1 To _dimensions(2)
@@ -80,7 +80,7 @@ Partial Friend NotInheritable Class ReportBuilder9
                 Text07 = Text16
                 Number63 = 0
                 For Number64 = 1 To _rowCount
-                    Indices06(1) = TableBuilder.FindLevel(_cells(Number64), _dimensions(1), 1, _factors(1).Var.DataType, Grid04)
+                    Indices06(1) = TableBuilder.FindValue(_cells(Number64), _dimensions(1), 1, _factors(1).Var.DataType, Grid04)
                     Indices06(2) = 0
                     TableBuilder.ComputeWeightedSum(2, Indices06, Indices07, Number62)
                     For Number93 = 1 To _dimensions(2)
@@ -112,7 +112,7 @@ Partial Friend NotInheritable Class ReportBuilder9
                 Number63 = 0
 
                 For Number64 = 1 To _rowCount
-                    Indices06(1) = TableBuilder.FindLevel(_cells(Number64), _dimensions(1), 1, _factors(1).Var.DataType, Grid04)
+                    Indices06(1) = TableBuilder.FindValue(_cells(Number64), _dimensions(1), 1, _factors(1).Var.DataType, Grid04)
                     Indices06(2) = 0
                     TableBuilder.ComputeWeightedSum(2, Indices06, Indices07, Number62)
                     For Number93 = 1 To _dimensions(2)

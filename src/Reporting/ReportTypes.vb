@@ -412,6 +412,11 @@ Partial Module ReportTypes
                 Return Values
             End Get
         End Property
+        Public ReadOnly Property SparedParms As Object()
+            Get
+                Return Values
+            End Get
+        End Property
         Public ReadOnly Property stvalue As Object()
             Get
                 Return Values

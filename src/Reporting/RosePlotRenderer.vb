@@ -2179,6 +2179,25 @@ Namespace Reporting
         End Sub
 
         ''' <summary>
+        ''' The outline of one stacked bin: the outer arc at baseRadius + radius from startAngle over
+        ''' sweepAngle, then the inner arc at baseRadius back (a base of 0 closes on the centre), in
+        ''' steps of at most one degree.
+        ''' </summary>
+        Public Sub cf6967735e368699cbe7eddb67a8d018b(ByVal startAngle As Single, ByVal sweepAngle As Single, ByVal radius As Single, ByVal baseRadius As Single, ByVal centerX As Single, ByVal centerY As Single, ByRef points() As System.Drawing.PointF)
+            Dim steps As Integer = Math.Max(1, CInt(Math.Ceiling(Math.Abs(sweepAngle))))
+            Dim angle, x, y As Single
+            ReDim points(2 * steps + 1)
+            For k As Integer = 0 To steps
+                angle = ((startAngle + sweepAngle * k / steps) Mod 360 + 360) Mod 360
+                ComputeOffsetPoint(centerX, centerY, angle, baseRadius + radius, x, y)
+                points(k) = New System.Drawing.PointF(x, y)
+                angle = ((startAngle + sweepAngle * (steps - k) / steps) Mod 360 + 360) Mod 360
+                ComputeOffsetPoint(centerX, centerY, angle, baseRadius, x, y)
+                points(steps + 1 + k) = New System.Drawing.PointF(x, y)
+            Next k
+        End Sub
+
+        ''' <summary>
         ''' The quadrant split gives the same point as centerX + r cos a, centerY + r sin a. The
         ''' sine is added, so on a Y-down surface the angle turns clockwise.
         ''' </summary>

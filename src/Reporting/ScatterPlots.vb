@@ -1343,7 +1343,7 @@ Partial Module ScatterPlots
         Dim MeanLineRadius As Double
         Dim MeanLines As ActiveLineStructure
         Dim MeanSymbolRadius As Double
-        Dim MeanSymbols As Double
+        Dim MeanSymbols As SymbolGroupsStructure
         Dim Meta As MetaType
         Dim MFName As String
         Dim NumExtraLines As Double
@@ -1380,7 +1380,7 @@ Partial Module ScatterPlots
         Dim ShowReferenceCircleLabels As Integer
         Dim ShowReferenceCircleMajorTickmarks As Integer
         Dim ShowReferenceCircleMinorTickmarks As Integer
-        Dim Symbols() As SymType
+        Dim Symbols As SymbolGroupsStructure
 
         ''' <summary>
         ''' Starting values for a rose plot: four axes, the legend, titles, plot data and layout reset,
@@ -1401,7 +1401,8 @@ Partial Module ScatterPlots
             ReDim ExtraLines(0) : ReDim ExtraLineAddEnds(0) : NumExtraLines = 0
             ReDim GridLine1(1) : ReDim GridLine2(1)
             ReDim Order(0) : NumOrder = 0
-            ReDim Symbols(0)
+            Symbols.Defaults(0, FENBEFEN.Enums._ObjectNumType.Group, FENBEFEN.Enums._ObjectFormatSource.Group, 0, System.Drawing.Color.Black, 100, 0, 140, 80)
+            MeanSymbols.Defaults(0, FENBEFEN.Enums._ObjectNumType.Group, FENBEFEN.Enums._ObjectFormatSource.Group, 0, System.Drawing.Color.Red, 100, 0, 140, 80)
             Legend.Reset()
             Labs.Reset()
             PD.Reset()
@@ -1559,6 +1560,7 @@ Partial Module ScatterPlots
         Dim Group() As SymbolStructure
         Dim NumRefs As Integer
         Dim Ref() As SymbolRefType
+        Dim ShowSymbols As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
             Dim cloned As SymbolGroupsStructure = Me
@@ -1621,6 +1623,8 @@ Partial Module ScatterPlots
         Dim PcntSize As Integer
         Dim Radius As Double
         Dim Shape As SymbolShapeType
+        ''' <summary>The group name shown beside the symbol in the legend.</summary>
+        Dim Text As String
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
             Dim cloned As SymbolStructure = Me

@@ -545,9 +545,12 @@ Partial Friend NotInheritable Class SectionVariable
         Dim Beta As Double
         Dim BetaName As String
         Dim Discrete As Integer
+        Dim FixedBound As Double
         Dim Group As Integer
         Dim LowerBound As Double
         Dim Name As String
+        Dim NameComp As String
+        Dim NameType As String
         Dim StartValue As Double
         Dim Type As Integer
         Dim UpperBound As Double
@@ -627,6 +630,14 @@ Partial Friend NotInheritable Class SectionVariable
         Dim c46ccc2adfc37dcd2357be0bb28bbed86 As Double
         Dim c5d26343922600d3355d48ce8cf5cf2a7 As Double
         Dim ca778a422b3c32f4e289ee1d3020f60f4 As Integer
+        Dim Alpha As Double
+        Dim Mean As Double
+        Dim StdError As Double
+        Dim Value As Double
+        Dim S1 As Double
+        Dim T1 As Double
+        Dim P1 As Double
+        Dim P2 As Double
     End Structure
 
     ''' <summary>
@@ -819,6 +830,7 @@ Partial Friend NotInheritable Class SectionVariable
         Dim LCol As Integer
         Dim Name As String
         Dim NCols As Integer
+        Dim NumSVC As Integer
     End Structure
 
     ''' <summary>

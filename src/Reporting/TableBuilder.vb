@@ -706,5 +706,25 @@ Partial Module TableBuilder
 
     End Sub
 
+    ''' <summary>
+    ''' The position (1 to count) of value among values(row, 1 to count), or 0 when it is not there.
+    ''' Number columns compare as numbers, all others as text.
+    ''' </summary>
+    Public Function FindValue(ByVal value As Object, ByVal count As Integer, ByVal row As Integer, ByVal dataType As DataTypes.DataKind, ByVal values(,) As Object) As Integer
+        For j As Integer = 1 To count
+            If dataType = DataTypes.DataKind.Number AndAlso IsNumeric(value) AndAlso IsNumeric(values(row, j)) Then
+                If CDbl(value) = CDbl(values(row, j)) Then Return j
+            ElseIf CStr(value) = CStr(values(row, j)) Then
+                Return j
+            End If
+        Next j
+        Return 0
+    End Function
+
+    ''' <summary>Shows text (such as the expanded model) in the panel's text box of control index.</summary>
+    Public Sub SetPanelText(ByVal index As Integer, ByVal text As String, ByRef panel As FENBEFEN.PanelFrm)
+        panel.Textbox1(index).Text = text
+    End Sub
+
 End Module
 End Namespace
