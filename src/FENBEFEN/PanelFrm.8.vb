@@ -536,8 +536,8 @@ Partial Public NotInheritable Class PanelFrm
                             ReportBuilder12.LoadModel(ProcIdNum, ControlDefs, Me)
 
                         Case 162
-                            Dim ReportBuilder23 As New Reporting.ReportBuilder23
-                            ReportBuilder23.BuildModelFromPanel(ProcIdNum, ControlDefs, Me)
+                            Dim CoxReportBuilder As New Reporting.CoxReportBuilder
+                            CoxReportBuilder.LoadPanelData(ProcIdNum, ControlDefs, Me)
 
                         Case 164
                             Dim BreakTableBuilder As New Reporting.BreakTableBuilder
