@@ -212,5 +212,11 @@ Partial Friend NotInheritable Class ModelFitter2
     Dim TotalBoundary As Double
     Dim TermBuffer As String
 #End Region
+
+    ''' <summary>The rulers the report's tables use.</summary>
+    Private Sub DefineRulers()
+        ReportPrinter.SetStandardRulers(RulerTypes, 10)
+    End Sub
+
 End Class
 End Namespace

@@ -253,5 +253,10 @@ Partial Friend NotInheritable Class NonlinearFitter
     Dim SpareResults() As Double
 #End Region
 
+    ''' <summary>The rulers the report's tables use.</summary>
+    Private Sub InitializeRulers()
+        ReportPrinter.SetStandardRulers(RulerList, 7)
+    End Sub
+
 End Class
 End Namespace

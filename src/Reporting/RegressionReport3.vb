@@ -324,5 +324,10 @@ L1:
 
 	End Sub
 
+    ''' <summary>The rulers the report's tables use.</summary>
+    Private Sub InitializeRulers()
+        ReportPrinter.SetStandardRulers(_rulers, 10)
+    End Sub
+
 End Class
 End Namespace

@@ -134,7 +134,7 @@ Partial Friend Class RegressionReport4
 		
 		ReportPrinter.ResetDocument(_document)
 		
-		RegressionMethods.LoadSmallRulerTable(_rulers)
+		ReportPrinter.SetStandardRulers(_rulers, 30)
 		
 		' Snapshot of the state after reading inputs. Each pass restores from it, so values from
 		' the previous dependent variable do not carry over.

@@ -264,5 +264,11 @@ Friend NotInheritable Partial Class RegressionReportBuilder
 	Private ColumnHeaders() As String
 	Private ColumnHeadersAlt() As String
 	Private ChartValues() As Double
+
+    ''' <summary>The rulers the report's tables use.</summary>
+    Private Sub WriteRulerSetup()
+        ReportPrinter.SetStandardRulers(RulerList, 9)
+    End Sub
+
 End Class
 End Namespace

@@ -63,6 +63,11 @@ Partial Friend NotInheritable Class RegressionReportWriter
 
 #End Region 'Class Variables
 
+    ''' <summary>The rulers the report's tables use.</summary>
+    Private Sub LoadRulerTables()
+        ReportPrinter.SetStandardRulers(_rulers, 13)
+    End Sub
+
 End Class
 
 End Namespace

@@ -159,5 +159,11 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private Attributes() As Object
     Private Footer As String
     Private ResponseFactors() As Factors.FactorType
+
+    ''' <summary>The rulers the report's tables use.</summary>
+    Private Sub InitializeRulers()
+        ReportPrinter.SetStandardRulers(_rulers, 14)
+    End Sub
+
 End Class
 End Namespace

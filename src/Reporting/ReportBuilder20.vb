@@ -191,5 +191,10 @@ Partial Friend NotInheritable Class ReportBuilder20
     Dim _outputRow() As Object
     Dim _meanRanks() As Double
 
+    ''' <summary>The rulers the report's tables use.</summary>
+    Private Sub LoadRulerDefaults()
+        ReportPrinter.SetStandardRulers(_rulers, 18)
+    End Sub
+
 End Class
 End Namespace

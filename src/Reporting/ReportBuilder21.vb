@@ -375,5 +375,11 @@ ShowMessage:
         ' The run ends here after the message. The cursor is already back to Default.
         MsgBox(_outputFormat)
     End Sub
+
+    ''' <summary>The rulers the report's tables use.</summary>
+    Private Sub InitializeRulers()
+        ReportPrinter.SetStandardRulers(_rulers, 15)
+    End Sub
+
 End Class
 End Namespace

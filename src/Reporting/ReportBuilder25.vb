@@ -128,5 +128,10 @@ Partial Friend NotInheritable Class ReportBuilder25
    Dim _formats() As ReportTypes.CellRecord
    Dim _panel As FENBEFEN.PanelFrm
 
+    ''' <summary>The rulers the report's tables use.</summary>
+    Private Sub InitializeRulers()
+        ReportPrinter.SetStandardRulers(_rulers, 15)
+    End Sub
+
 End Class
 End Namespace

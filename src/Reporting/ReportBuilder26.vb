@@ -263,5 +263,10 @@ L2:
 
 
 
+    ''' <summary>The rulers the report's tables use.</summary>
+    Private Sub InitializeRulers()
+        ReportPrinter.SetStandardRulers(_rulers, 9)
+    End Sub
+
 End Class
 End Namespace

@@ -197,6 +197,12 @@ Friend NotInheritable Partial Class ReportBuilder27
     Private Labels() As String
     Private _stateValues() As Object
     Private _statusText As String
+
+    ''' <summary>The rulers the report's tables use.</summary>
+    Private Sub InitializeRulers()
+        ReportPrinter.SetStandardRulers(_rulers, 10)
+    End Sub
+
 End Class
 
 End Namespace

@@ -148,7 +148,7 @@ Partial Friend NotInheritable Class ReportBuilder8
         _regression.Nrows = CellWriter.GetCount()
         Call ReportPrinter.ResetDocument(_document)
 
-        Call RegressionMethods.LoadLargeRulerTable(_rulers)
+        Call ReportPrinter.SetStandardRulers(_rulers, 30)
 
         ' This holds the settings shared by all responses. Each pass restores _regression from it,
         ' so values computed for one response cannot carry into the next.

@@ -372,5 +372,10 @@ Partial Friend NotInheritable Class ReportBuilder9
     'Summary variables
     Private Number123 As Integer 'frequency of currently in memory
 
+    ''' <summary>The rulers the report's tables use.</summary>
+    Private Sub InitializeRulers()
+        ReportPrinter.SetStandardRulers(Rulers, 12)
+    End Sub
+
     End Class
 End Namespace

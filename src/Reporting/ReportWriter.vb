@@ -197,5 +197,10 @@ Friend NotInheritable Partial Class ReportWriter
 #End Region
 
 
+    ''' <summary>The rulers the report's tables use.</summary>
+    Private Sub InitializeRulers()
+        ReportPrinter.SetStandardRulers(_rulers, 14)
+    End Sub
+
 End Class
 End Namespace

@@ -339,5 +339,10 @@ L3:
         End Select
     End Sub
 
+    ''' <summary>The rulers the report's tables use.</summary>
+    Private Sub InitializeRulers()
+        ReportPrinter.SetStandardRulers(Rulers, 12)
+    End Sub
+
 End Class
 End Namespace

@@ -197,5 +197,11 @@ Friend NotInheritable Partial Class ScatterPlotBuilder
    Private Mode As Integer
 
 #End Region
+
+    ''' <summary>The rulers the report's tables use.</summary>
+    Private Sub InitializeRulers()
+        ReportPrinter.SetStandardRulers(_rulers, 16)
+    End Sub
+
 End Class
 End Namespace

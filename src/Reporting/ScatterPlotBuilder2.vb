@@ -163,5 +163,11 @@ Namespace Reporting
       Private PendingCount As Integer
       Private Version As Integer
       Private Flags As Integer
+
+    ''' <summary>The rulers the report's tables use.</summary>
+    Private Sub InitializeRulers()
+        ReportPrinter.SetStandardRulers(Rulers, 10)
+    End Sub
+
    End Class
 End Namespace

@@ -113,5 +113,11 @@ Partial Friend NotInheritable Class ScatterReportBuilder
     Private ValueIndex As Integer
     Private ItemTypes() As ReportTypes.CellRecord
     Private Panel As FENBEFEN.PanelFrm
+
+    ''' <summary>The rulers the report's tables use.</summary>
+    Private Sub PopulateRulers()
+        ReportPrinter.SetStandardRulers(Rulers, 10)
+    End Sub
+
 End Class
 End Namespace

@@ -244,5 +244,10 @@ Partial Friend NotInheritable Class SpectrumReport
 		_rulers = New ReportTypes.RulerType(14) {}
 	End Sub
 
+    ''' <summary>The rulers the report's tables use.</summary>
+    Private Sub LoadRulerTemplates()
+        ReportPrinter.SetStandardRulers(_rulers, 14)
+    End Sub
+
 End Class
 End Namespace

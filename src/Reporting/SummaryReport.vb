@@ -242,5 +242,11 @@ Partial Friend NotInheritable Class SummaryReport
     Private Pass As Integer
     Private Stage As Integer
     Private Round As Integer
+
+    ''' <summary>The rulers the report's tables use.</summary>
+    Private Sub InitializeRulerData()
+        ReportPrinter.SetStandardRulers(_rulers, 9)
+    End Sub
+
 End Class
 End Namespace

@@ -80,5 +80,10 @@ Partial Friend NotInheritable Class TwoStageRegression
 
 	Dim _rawValues() As Object
 
+    ''' <summary>The rulers the report's tables use.</summary>
+    Private Sub InitRulers()
+        ReportPrinter.SetStandardRulers(_rulers, 9)
+    End Sub
+
 End Class
 End Namespace

@@ -206,6 +206,11 @@ Friend NotInheritable Partial Class WeibullReportBuilder
     Private _cdfValue As Double
     Private _residualValue As Double
 
+    ''' <summary>The rulers the report's tables use.</summary>
+    Private Sub InitializeRulers()
+        ReportPrinter.SetStandardRulers(_rulers, 10)
+    End Sub
+
 End Class
 
 End Namespace
