@@ -171,11 +171,8 @@ Partial Friend NotInheritable Class PoissonModels
         Dim ValueFormat As String
         Dim VariableCount As Integer
         Dim Variables As Double
-        Dim WeibullGroup() As Double
         Dim WeibullGroupIdx As Integer
-        Dim WeibullGroups() As Double
         Dim WeightMode As Integer
-        Dim WtyGr As Integer
         Dim XMax As Double
         Dim XMin As Double
         Dim ZeroTime As Double
@@ -209,8 +206,6 @@ Partial Friend NotInheritable Class PoissonModels
             If RelTimes IsNot Nothing Then cloned.RelTimes = CType(RelTimes.Clone, Double())
             If TimeFractions IsNot Nothing Then cloned.TimeFractions = CType(TimeFractions.Clone, Double())
             If Times IsNot Nothing Then cloned.Times = CType(Times.Clone, Double())
-            If WeibullGroup IsNot Nothing Then cloned.WeibullGroup = CType(WeibullGroup.Clone, Double())
-            If WeibullGroups IsNot Nothing Then cloned.WeibullGroups = CType(WeibullGroups.Clone, Double())
             Return cloned
         End Function
     End Structure

@@ -180,7 +180,6 @@ Friend NotInheritable Partial Class ScatterPlotBuilder
    ''' </summary>
    Private Matrix(,) As Double
    Private Arguments() As Object
-   Private Format As String
    Private Alpha As Double
    Private Beta As Double
    Private _factors() As Reporting.Factors.FactorType

@@ -169,5 +169,12 @@ Namespace Reporting
         ReportPrinter.SetStandardRulers(Rulers, 10)
     End Sub
 
+    ''' <summary>Censoring of a row as its CensorStatus holds it (1 is a failure).</summary>
+    Private Enum CensorKind
+        RightCensored = 0
+        LeftCensored = 2
+        IntervalCensored = 3
+    End Enum
+
    End Class
 End Namespace

@@ -5,7 +5,7 @@ Partial NotInheritable Class WeibullReportBuilder
 
 	Private Sub BuildReport2()
 		_pageCounter = 0
-		With _dataSet.WeibullGroups(_dataSet.GroupIndex)
+		With _dataSet.Groups(_dataSet.GroupIndex)
 			_mleCount = .wMLE.M
 			' With no fitted parameters, nothing is written for this group.
 			If _mleCount = 0 Then Exit Sub

@@ -11,7 +11,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
         _pageCounter = 0
         _groupIndex = _dataSet.GroupIndex
         _heSection.FirstSectionTitle = 1
-        With _dataSet.WeibullGroups(_groupIndex)
+        With _dataSet.Groups(_groupIndex)
             _mleCount = .wMLE.M
             ' With no maximum-likelihood results for this group, return before anything is
             ' written: no note, no table and no sheet rows.

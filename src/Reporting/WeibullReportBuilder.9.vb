@@ -5,7 +5,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
     'Weibull Plot
     Private Sub BuildWeibullTable()
         _pageCounter = 0
-        With _dataSet.WeibullGroup(_dataSet.WtyGr)
+        With _dataSet.Groups(_dataSet.GroupIndex)
             _mleCount = .wMLE.M
             ' Without a fitted model, nothing is written, not even the closing blank line.
             If _mleCount = 0 Then Exit Sub
