@@ -79,5 +79,21 @@ Namespace Reporting
             ReportPrinter.WriteSectionBreaks(_header)
         End Sub
 
+    ''' <summary>
+    ''' Formats a test statistic and its probability and picks the decision for Choose: 1 (none)
+    ''' when the probability is missing, 2 when it is below alpha, 3 otherwise.
+    ''' </summary>
+    Private Sub FormatStatistic(ByVal statistic As Double, ByVal probability As Double, ByRef statisticText As Object, ByRef probabilityText As Object, ByVal alpha As Double, ByRef decision As Integer, ByVal statisticFormat As String, ByVal probabilityFormat As String)
+        statisticText = ValueFormatter.FormatValue(statistic, statisticFormat)
+        probabilityText = ValueFormatter.FormatValue(probability, probabilityFormat)
+        If probability = -1.7E+308 Then
+            decision = 1
+        ElseIf probability < alpha Then
+            decision = 2
+        Else
+            decision = 3
+        End If
+    End Sub
+
     End Class
 End Namespace
