@@ -1,0 +1,98 @@
+Imports SF = MathNet.Numerics.SpecialFunctions
+
+Namespace Reporting
+''' <summary>
+''' Exact pieces of the two-by-two table analyses: the margins of a score table, binomial
+''' coefficients, tails of the (noncentral) hypergeometric distribution of the first cell given
+''' the margins, and the exact conditional limits of the odds ratio found from those tails.
+''' </summary>
+Module BrentSolver
+
+    ''' <summary>
+    ''' Fills the two group sizes of a score table from its cells (successes and failures of each
+    ''' group) and marks the margins as filled.
+    ''' </summary>
+    Sub c88bbd8f5f5ea674b8a5a3f1deb0a93fd(ByRef table As SectionVariable.P2TableType)
+        table.c46ccc2adfc37dcd2357be0bb28bbed86 = table.c445958fa8db26e97e3dbcd02c5944c3d + table.c2993bfbaac794b0e8ed34de88b761fa5
+        table.c0050e7f8ef4a3a4556266d31d0cb6ad7 = table.c2ef998ad1736323ec44d6a51083bf7d2 + table.c5d26343922600d3355d48ce8cf5cf2a7
+        table.ca778a422b3c32f4e289ee1d3020f60f4 = 1
+    End Sub
+
+    ''' <summary>Clears a hypothesis row before its settings are copied in.</summary>
+    Sub c88bbd8f5f5ea674b8a5a3f1deb0a93fd(ByRef row As CategoryModels.HypothesisRowType)
+        row = New CategoryModels.HypothesisRowType
+    End Sub
+
+    Sub CalcTable(ByRef table As SectionVariable.P2TableType)
+        c88bbd8f5f5ea674b8a5a3f1deb0a93fd(table)
+    End Sub
+
+    Sub InitT(ByRef table As SectionVariable.P2TableType)
+        c88bbd8f5f5ea674b8a5a3f1deb0a93fd(table)
+    End Sub
+
+    ''' <summary>Log of the binomial coefficient (total over count).</summary>
+    Function c96534bd55d989f5cbbed51b83f2f1d56(ByVal total As Double, ByVal count As Double) As Double
+        Return SF.BinomialLn(CInt(Int(total)), CInt(Int(count)))
+    End Function
+
+    ''' <summary>
+    ''' P(X &lt;= k) (lower = True) or P(X &gt;= k) of the first cell X given row totals r1, r2 and
+    ''' first column total c, when the odds ratio is psi (psi 1 is Fisher's central case).
+    ''' </summary>
+    Private Function Tail(ByVal k As Integer, ByVal r1 As Integer, ByVal r2 As Integer, ByVal c As Integer, ByVal psi As Double, ByVal lower As Boolean) As Double
+        Dim low As Integer = Math.Max(0, c - r2), high As Integer = Math.Min(r1, c)
+        If k < low Then Return If(lower, 0.0#, 1.0#)
+        If k > high Then Return If(lower, 1.0#, 0.0#)
+        Dim logPsi As Double = Math.Log(psi)
+        Dim logs(high - low) As Double
+        Dim top As Double = Double.NegativeInfinity
+        For x As Integer = low To high
+            logs(x - low) = SF.BinomialLn(r1, x) + SF.BinomialLn(r2, c - x) + x * logPsi
+            top = Math.Max(top, logs(x - low))
+        Next
+        Dim total As Double = 0, part As Double = 0
+        For x As Integer = low To high
+            Dim w As Double = Math.Exp(logs(x - low) - top)
+            total += w
+            If (lower AndAlso x <= k) OrElse (Not lower AndAlso x >= k) Then part += w
+        Next
+        Return part / total
+    End Function
+
+    ''' <summary>Probability = the lower (Tail 0) or upper (Tail 1) tail at Count, odds ratio Scale.</summary>
+    Sub Evaluate(ByRef params As Boundaries.BoundParams)
+        Dim r1 As Integer = CInt(Int(params.RowTotal1)), r2 As Integer = CInt(Int(params.RowTotal2))
+        Dim c As Integer = CInt(Int(params.ColumnTotal)), k As Integer = CInt(Int(params.Count))
+        Dim psi As Double = If(params.Scale > 0, params.Scale, 1.0#)
+        params.Probability = Tail(k, r1, r2, c, psi, params.Tail = 0)
+    End Sub
+
+    ''' <summary>
+    ''' Exact conditional limits of the odds ratio at level 1 - alpha: lower solves
+    ''' P(X &gt;= n11; psi) = alpha / 2 and upper P(X &lt;= n11; psi) = alpha / 2, by bisection on
+    ''' log psi. A limit at the edge of the support is 0 or 1.7E+308 (infinite).
+    ''' </summary>
+    Sub ExactOddsRatioLimits(ByVal alpha As Double, ByVal n11 As Double, ByVal n12 As Double, ByVal n21 As Double, ByVal n22 As Double, ByRef lower As Double, ByRef upper As Double)
+        Dim a As Integer = CInt(Int(n11)), r1 As Integer = CInt(Int(n11 + n12)), r2 As Integer = CInt(Int(n21 + n22))
+        Dim c As Integer = CInt(Int(n11 + n21))
+        Dim low As Integer = Math.Max(0, c - r2), high As Integer = Math.Min(r1, c)
+        Dim half As Double = alpha / 2
+        lower = If(a <= low, 0.0#, SolveOdds(a, r1, r2, c, half, False))
+        upper = If(a >= high, 1.7E+308, SolveOdds(a, r1, r2, c, half, True))
+    End Sub
+
+    Private Function SolveOdds(ByVal a As Integer, ByVal r1 As Integer, ByVal r2 As Integer, ByVal c As Integer, ByVal target As Double, ByVal lowerTail As Boolean) As Double
+        ' The upper tail P(X >= a) rises with psi, the lower tail P(X <= a) falls.
+        Dim lo As Double = -50, hi As Double = 50
+        For i As Integer = 1 To 200
+            Dim mid As Double = (lo + hi) / 2
+            Dim p As Double = Tail(a, r1, r2, c, Math.Exp(mid), lowerTail)
+            If (p > target) = lowerTail Then lo = mid Else hi = mid
+            If hi - lo < 0.000000000001 Then Exit For
+        Next
+        Return Math.Exp((lo + hi) / 2)
+    End Function
+
+End Module
+End Namespace
