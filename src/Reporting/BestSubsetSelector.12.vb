@@ -46,7 +46,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
         Iteration = 1
         Do While Iteration <= DisplayMode
             If Iteration < DisplayMode Then
-                CellText = CStr(Data.ReportData.Categories(0).C(Iteration))
+                CellText = CStr(Data.ReportData.Cat(0).C(Iteration))
             Else
                 CellText = StringTable.GetString(553682)
             End If
@@ -65,7 +65,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
         Loop
         ReportSettings.PageLayout.OutputWidth = 8 + Data.GroupCount
         PrintFormat.SkipTotal = 1
-        PrintFormat.Page = Report.PageTitle
+        PrintFormat.Page = Report.Ptt
         PrintFormat.Dbl = DefaultIndex
         If HeaderCount = 2 Then
             PrintFormat.NumHeaders = 2
@@ -82,14 +82,14 @@ Partial Friend NotInheritable Class BestSubsetSelector
         PrintFormat.DataRuler = Rulers(8)
         PrintFormat.RowsPerCell = 1
         PrintFormat.UnderlineNextToLast = 0
-        MatrixPrinter.Matrix(PrintFormat, CellValues, Report)
+        MatrixPrinter.PrintMatrix(PrintFormat, CellValues, Report)
     End Sub
 
     Private Sub BuildFooter()
         ColumnIndex2 = 1
         Do While ColumnIndex2 <= NumColumns
             If ColumnIndex2 < NumColumns Then
-                CellValues(1, ColumnIndex2) = Data.ReportData.Categories(0).C(ColumnIndex2)
+                CellValues(1, ColumnIndex2) = Data.ReportData.Cat(0).C(ColumnIndex2)
             Else
                 CellValues(1, ColumnIndex2) = StringTable.GetString(553682)
             End If

@@ -168,6 +168,10 @@ Module ClusterModel
         Dim Slot20 As Object
         Dim Slot21 As Object
         Dim Slot22 As Object
+        ''' <summary>The rate summary of a column, as SummaryStatistics computes it.</summary>
+        Dim Count, Missing, Sum, TotalExposure, TotalEvents, OverallRate As Double
+        Dim Mean, MeanLower, MeanUpper, Median, MedianLower, MedianUpper As Double
+        Dim StdDev, StdError, CoefVariation, CoefDispersion, CoefError, Minimum, Maximum, NormalityProb As Double
     End Structure
 
     Public Structure Block
@@ -312,6 +316,8 @@ Module ClusterModel
         Dim Labels() As String
         Dim Sizes() As Integer
         Dim Seed As Integer
+        ''' <summary>Indent of the title lines, in half steps.</summary>
+        Dim TitleIndent As Integer
         ''' <summary>
         ''' The buffers are fixed sizes no matter what RowCount or ColumnCount hold. Weights has 3
         ''' elements and the other arrays have 23 (0 To 22). Calling this again clears anything

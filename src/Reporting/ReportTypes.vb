@@ -412,6 +412,11 @@ Partial Module ReportTypes
                 Return Values
             End Get
         End Property
+        Public ReadOnly Property SparedParms As Object()
+            Get
+                Return Values
+            End Get
+        End Property
         Public ReadOnly Property stvalue As Object()
             Get
                 Return Values
@@ -619,7 +624,6 @@ Partial Module ReportTypes
         Public FirstSectionTitle As Integer
         Public FirstTopTitle As Integer
         Public Italics As Integer
-        Public PageTitle As PageTitleType
         Public PictureHeight As Double
         Public PictureSizeFlag As Integer
         Public PictureWidth As Double
@@ -849,7 +853,7 @@ Partial Module ReportTypes
     ''' A decimals setting such as "3" gives the format "0.000", and 0 or less gives "0". Text that
     ''' is not a number is taken to be a format already.
     ''' </summary>
-    Private Function NumberFormatFor(ByVal setting As String) As String
+    Friend Function NumberFormatFor(ByVal setting As String) As String
         If Not IsNumeric(setting) Then Return setting
         Dim decimals As Integer = CInt(setting)
         If decimals <= 0 Then Return "0"

@@ -180,7 +180,6 @@ Friend NotInheritable Partial Class ScatterPlotBuilder
    ''' </summary>
    Private Matrix(,) As Double
    Private Arguments() As Object
-   Private Format As String
    Private Alpha As Double
    Private Beta As Double
    Private _factors() As Reporting.Factors.FactorType
@@ -197,5 +196,11 @@ Friend NotInheritable Partial Class ScatterPlotBuilder
    Private Mode As Integer
 
 #End Region
+
+    ''' <summary>The rulers the report's tables use.</summary>
+    Private Sub InitializeRulers()
+        ReportPrinter.SetStandardRulers(_rulers, 16)
+    End Sub
+
 End Class
 End Namespace

@@ -387,6 +387,8 @@ Partial Module ScatterPlots
         Dim GSDesign As Double
         Dim GSDirection As Double
         Dim GSPlotType As Integer
+        ''' <summary>Whether overlapping efficacy and futility bounds are kept as solved.</summary>
+        Dim KeepOverlapped As Integer
         Dim LineUpDown() As Integer
         Dim OrigLabel() As String
 
@@ -813,16 +815,22 @@ Partial Module ScatterPlots
         Dim Label As String
         Dim NumDataPoints As Integer
         Dim XMinMax As CategoryModels.MinMaxType
-        Dim XYData() As Double
+        Dim XYData() As LinePlotPointType
         Dim YMinMax As CategoryModels.MinMaxType
     End Structure
 
     <Serializable()> Structure LinePlotLineDataType
-        Dim Groups() As PoissonModels.WeibullGroupType
+        Dim Groups() As LinePlotDataType
         Dim NumGroups As Integer
     End Structure
 
+    ''' <summary>One point of a line plot: censor 1 marks a censored time drawn as a tick.</summary>
     <Serializable()> Structure LinePlotPointType
+        Dim X As Double
+        Dim Y As Double
+        Dim Lower As Double
+        Dim Upper As Double
+        Dim Censor As Integer
     End Structure
 
     <Serializable()> Structure LineStructure : Implements ICloneable
@@ -1397,9 +1405,8 @@ Partial Module ScatterPlots
             ReDim ExtraLines(0) : ReDim ExtraLineAddEnds(0) : NumExtraLines = 0
             ReDim GridLine1(1) : ReDim GridLine2(1)
             ReDim Order(0) : NumOrder = 0
-            Symbols.Defaults(1, FENBEFEN.Enums._ObjectNumType.Group, FENBEFEN.Enums._ObjectFormatSource.Group, 0, System.Drawing.Color.Black, 100, 0, 400, 100)
-            Symbols.ShowSymbols = 1
-            MeanSymbols.Defaults(1, FENBEFEN.Enums._ObjectNumType.Group, FENBEFEN.Enums._ObjectFormatSource.Group, 2, System.Drawing.Color.Red, 100, 0, 500, 100)
+            Symbols.Defaults(0, FENBEFEN.Enums._ObjectNumType.Group, FENBEFEN.Enums._ObjectFormatSource.Group, 0, System.Drawing.Color.Black, 100, 0, 140, 80)
+            MeanSymbols.Defaults(0, FENBEFEN.Enums._ObjectNumType.Group, FENBEFEN.Enums._ObjectFormatSource.Group, 0, System.Drawing.Color.Red, 100, 0, 140, 80)
             Legend.Reset()
             Labs.Reset()
             PD.Reset()
@@ -1524,6 +1531,7 @@ Partial Module ScatterPlots
         Dim ShowNoInt As Double
         Dim ShowRadiusPct As Integer
         Dim VariableLabels As Integer
+        Dim XErrorInputType As FENBEFEN.Enums._UserErrorInputType
         Dim XGridValues As String
         Dim YErrorInputType As FENBEFEN.Enums._UserErrorInputType
         Dim ZType As Integer
@@ -1620,7 +1628,7 @@ Partial Module ScatterPlots
         Dim PcntSize As Integer
         Dim Radius As Double
         Dim Shape As SymbolShapeType
-        ''' <summary>The name of the group the symbol stands for.</summary>
+        ''' <summary>The group name shown beside the symbol in the legend.</summary>
         Dim Text As String
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
