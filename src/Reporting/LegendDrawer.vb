@@ -107,6 +107,7 @@ Module LegendDrawer
         groups = Math.Min(groups, Math.Max(count, 1))
         Dim perGroup As Integer = CInt(Math.Ceiling(count / groups))
 
+        Dim x As Double = 0, y As Double = 0, widest As Double = 0, tallest As Double = 0
         For first As Integer = 1 To count Step Math.Max(perGroup, 1)
             Dim last As Integer = Math.Min(first + perGroup - 1, count)
             Dim textWidth As Double = 0, maxHeight As Double = 0, maxTitle As Double = 0, maxTitleWidth As Double = 0

@@ -98,6 +98,9 @@ Module PlotWriter2
             plot.Axis(slot).Ref.Active = If(slot = 0 OrElse slot = 3, 1, 0)
             plot.Axis(slot).TickMajor.Defaults(plot.Axis(slot).Ref.Active, 1, 6, 0, Color.Black)
             plot.Axis(slot).Line.Defaults(FENBEFEN.Enums._ObjectNumType.One, FENBEFEN.Enums._LineDirection.Horizontal, 1, Color.Black)
+            plot.Axis(slot).Ref.Format.Defaults(0)
+            plot.Axis(slot).Ref.MinPlot = Missing
+            plot.Axis(slot).Ref.MaxPlot = Missing
         Next
         plot.Labs.Reset()
         plot.Labs.Title1(2).Text = sp.Labels.T
@@ -115,6 +118,7 @@ Module PlotWriter2
         plot.Legend.Position = 10
         plot.Legend.Label.Text = sp.Labels.G
         plot.Legend.Margin = {20, 20, 20, 20}
+        plot.Legend.ShowFrame = 1
         Dim symbols As ScatterPlots.SymbolGroupsStructure = LegendDrawer.GroupSymbols(numGroups)
 
         Dim xMin As Double = Double.MaxValue, xMax As Double = Double.MinValue
@@ -143,6 +147,7 @@ Module PlotWriter2
                     AxisDrawer.MeasureAxis(plot.Axis(slot), message, g)
                 Next
                 LegendDrawer.InitializeLegend(numGroups, plot.Legend)
+                plot.Legend.MarginInside = {6, 6, 6, 6}
                 LegendDrawer.SetupLegend(1, plot.Legend, g)
                 For pass As Integer = 1 To 2
                     LegendDrawer.GroupEntries(pass, plot.Legend, sp.GroupName, symbols, Nothing, g)

@@ -23,7 +23,7 @@ Partial Module ReportWriter4
     Private Sub StartInput(ByRef box As BoxPlotRendering.BoxPlotInStructure, ByVal numRows As Integer, ByVal names1() As String, ByVal names2() As String, ByVal name1 As String, ByVal responseName As String, ByVal name2 As String, ByVal title As String, ByVal subtitle As String)
         Dim count1 As Integer = If(names1 Is Nothing, 1, Math.Max(names1.Length - 1, 1))
         Dim count2 As Integer = If(names2 Is Nothing, 1, Math.Max(names2.Length - 1, 1))
-        With box.PlotSettings
+        With box.SPL
             .NumRows = numRows
             .NumGrp1s = count1
             .NumGrp2s = count2
@@ -55,7 +55,7 @@ Partial Module ReportWriter4
             .Y = value
             .Grp1 = level1
             .Grp2 = level2
-            .Group = (level1 - 1) * CInt(box.PlotSettings.NumGrp2s) + level2
+            .Group = (level1 - 1) * CInt(box.SPL.NumGrp2s) + level2
             .F = 1
             .W = 1
         End With
@@ -91,8 +91,8 @@ Partial Module ReportWriter4
     ''' <summary>The input of a plot of the means 1 to n of the levels of one factor.</summary>
     Sub WriteMeanPlot(ByVal n As Integer, ByVal means() As Double, ByVal names() As String, ByVal name1 As String, ByVal responseName As String, ByVal title As String, ByVal subtitle As String, ByRef box As BoxPlotRendering.BoxPlotInStructure)
         StartInput(box, n, names, Nothing, name1, responseName, "", title, subtitle)
-        box.PlotSettings.ProcDataInputType = FENBEFEN.Enums._ProcDataInputType.MeansPlot
-        box.PlotSettings.YErrorInputType = FENBEFEN.Enums._UserErrorInputType.NoError
+        box.SPL.ProcDataInputType = FENBEFEN.Enums._ProcDataInputType.MeansPlot
+        box.SPL.YErrorInputType = FENBEFEN.Enums._UserErrorInputType.NoError
         For row As Integer = 1 To n
             SetRow(box, row, means(row), row, 1)
         Next
@@ -104,8 +104,8 @@ Partial Module ReportWriter4
     ''' </summary>
     Sub WriteInteractionPlot(ByVal count1 As Integer, ByVal count2 As Integer, ByVal table(,) As Double, ByVal names1() As String, ByVal names2() As String, ByVal name1 As String, ByVal responseName As String, ByVal name2 As String, ByVal title As String, ByVal subtitle As String, ByRef box As BoxPlotRendering.BoxPlotInStructure)
         StartInput(box, count1 * count2, names1, names2, name1, responseName, name2, title, subtitle)
-        box.PlotSettings.ProcDataInputType = FENBEFEN.Enums._ProcDataInputType.MeansPlot
-        box.PlotSettings.YErrorInputType = FENBEFEN.Enums._UserErrorInputType.NoError
+        box.SPL.ProcDataInputType = FENBEFEN.Enums._ProcDataInputType.MeansPlot
+        box.SPL.YErrorInputType = FENBEFEN.Enums._UserErrorInputType.NoError
         Dim row As Integer = 0
         For level1 As Integer = 1 To count1
             For level2 As Integer = 1 To count2
@@ -114,7 +114,7 @@ Partial Module ReportWriter4
                 SetRow(box, row, table(level1, level2), level1, level2)
             Next
         Next
-        box.PlotSettings.NumRows = row
+        box.SPL.NumRows = row
     End Sub
 
     Sub WriteSalesPlot(ByVal count1 As Integer, ByVal count2 As Integer, ByVal table(,) As Double, ByVal names1() As String, ByVal names2() As String, ByVal name1 As String, ByVal responseName As String, ByVal name2 As String, ByVal title As String, ByVal subtitle As String, ByRef box As BoxPlotRendering.BoxPlotInStructure)
@@ -145,17 +145,17 @@ Partial Module ReportWriter4
     ''' </summary>
     Sub ShowPlotForm(ByVal formType As FENBEFEN.Enums._FormType, ByVal formOption As FormOption, ByVal numValues As Integer, ByRef box As BoxPlotRendering.BoxPlotInStructure, ByRef numPlots As Integer, ByRef fileNames() As String, ByRef inString As String, ByVal editInteractive As Integer, ByRef panel As FENBEFEN.PanelFrm, ByVal showWindow As Boolean)
         If numValues <= 0 OrElse box.XYData Is Nothing Then Exit Sub
-        PlotWriter2.AddMetaFile(box.PlotSettings, numPlots, fileNames, "BoxPlot")
-        box.PlotSettings.Formtype = formType
-        box.PlotSettings.PlotSubType = formOption
-        box.PlotSettings.EditInteractive = editInteractive
+        PlotWriter2.AddMetaFile(box.SPL, numPlots, fileNames, "BoxPlot")
+        box.SPL.Formtype = formType
+        box.SPL.PlotSubType = formOption
+        box.SPL.EditInteractive = editInteractive
         box.InString = inString
         If showWindow AndAlso editInteractive <> 0 AndAlso Not ReportSettings.IsBatchMode Then
             Dim window As FENBEFEN.BoxPlotFrm = AppContext.ActiveDocument.GetBoxPlotForm()
             window.Temp = CType(box.Clone, BoxPlotRendering.BoxPlotInStructure)
-            window.Temp.PlotSettings.GraphicsInitType = 2
+            window.Temp.SPL.GraphicsInitType = 2
             window.FormKind = formType
-            window.ProcDataInputType = box.PlotSettings.ProcDataInputType
+            window.ProcDataInputType = box.SPL.ProcDataInputType
             window.ShowDialog()
             If Not window.Aborted Then
                 inString = window.Temp.InString
@@ -164,7 +164,7 @@ Partial Module ReportWriter4
             window.Dispose()
         End If
         Dim plot As BoxPlotRendering.BoxPlotStructure
-        plot.Initialize(formType, box.PlotSettings.ProcDataInputType)
+        plot.Initialize(formType, box.SPL.ProcDataInputType)
         BoxPlotRendering.DrawBoxPlot(box, plot, New System.ComponentModel.BackgroundWorker)
     End Sub
 
