@@ -56,21 +56,29 @@ Partial Module GroupUpdater
             yhat = ModelValue(fit, group.Beta, x)
         End If
         If yhat = Missing Then Return result
-        Dim code As Integer = fit.FPT.YTransNo
-        result.Yhat = CurveFitRoutines.Untransform(code, yhat)
+        result.Yhat = RawY(fit, yhat)
         If halfWidth <> Missing Then
-            Dim lower As Double = CurveFitRoutines.Untransform(code, yhat - halfWidth)
-            Dim upper As Double = CurveFitRoutines.Untransform(code, yhat + halfWidth)
+            Dim lower As Double = RawY(fit, yhat - halfWidth)
+            Dim upper As Double = RawY(fit, yhat + halfWidth)
             result.LCL = If(lower <> Missing AndAlso upper <> Missing, Math.Min(lower, upper), Missing)
             result.UCL = If(lower <> Missing AndAlso upper <> Missing, Math.Max(lower, upper), Missing)
         End If
         Return result
     End Function
 
+    ''' <summary>A Y value on the transformed scale back on the raw scale (none: as it is).</summary>
+    Private Function RawY(ByVal fit As FitModels.CFitType, ByVal y As Double) As Double
+        Return If(fit.FPT.YTransNo > 0, CurveFitRoutines.Untransform(fit.FPT.YTransNo, y), y)
+    End Function
+
+    ''' <summary>An X value on the raw scale on the transformed scale (none: as it is).</summary>
+    Private Function TransformedX(ByVal fit As FitModels.CFitType, ByVal x As Double) As Double
+        Return If(fit.FPT.XTransNo > 0, CurveFitRoutines.TransformValue(fit.FPT.XTransNo, x), x)
+    End Function
+
     ''' <summary>The prediction of a group at a raw x value (mode is kept for the callers).</summary>
     Sub GrXY(ByVal mode As Integer, ByVal x As Double, ByVal fit As FitModels.CFitType, ByVal group As FitModels.CFGroupType, ByRef result As FitModels.PredValueType)
-        Dim xTransformed As Double = If(fit.FPT.XTransNo > 0, CurveFitRoutines.TransformValue(fit.FPT.XTransNo, x), x)
-        result = Predict(fit, group, xTransformed)
+        result = Predict(fit, group, TransformedX(fit, x))
     End Sub
 
     Sub PredictAtX(ByVal mode As Integer, ByVal x As Double, ByVal fit As FitModels.CFitType, ByVal group As FitModels.CFGroupType, ByRef result As FitModels.PredValueType)
@@ -137,8 +145,9 @@ Partial Module GroupUpdater
 
     ''' <summary>
     ''' Writes the curve-fit plot of rows 1 to sp.NumRows (one group per fitted group, sp.CG) into
-    ''' a new metafile, with each group's fitted curve on the scale of sp.CF.FPT.FuncType (1 raw,
-    ''' else transformed); the curve plot window edits the settings inString first.
+    ''' a new metafile, with each group's fitted curve over the raw X values, on the raw Y scale
+    ''' for sp.CF.FPT.FuncType 1 and the transformed one otherwise; the curve plot window edits
+    ''' the settings inString first.
     ''' </summary>
     Sub UpdatePlot(ByRef sp As ScatterPlots.SpInParmsType, ByRef data() As ScatterPlots.PlotArrayType, ByRef numPlots As Integer, ByRef fileNames() As String, ByRef inString As String, ByRef panel As FENBEFEN.PanelFrm)
         PlotWriter2.AddMetaFile(sp, numPlots, fileNames, "CurveFitPlot")
@@ -150,10 +159,9 @@ Partial Module GroupUpdater
         PlotWriter2.DrawScatterPlot(sp, data, False,
             Function(group As Integer, x As Double) As Double
                 If groups Is Nothing OrElse group >= groups.Length Then Return Missing
-                Dim xTransformed As Double = If(rawScale AndAlso fit.FPT.XTransNo > 0, CurveFitRoutines.TransformValue(fit.FPT.XTransNo, x), x)
-                Dim prediction As FitModels.PredValueType = Predict(fit, groups(group), xTransformed)
-                If rawScale OrElse prediction.Yhat = Missing Then Return prediction.Yhat
-                Return If(fit.FPT.YTransNo > 0, CurveFitRoutines.TransformValue(fit.FPT.YTransNo, prediction.Yhat), prediction.Yhat)
+                Dim prediction As FitModels.PredValueType = Predict(fit, groups(group), TransformedX(fit, x))
+                If rawScale OrElse prediction.Yhat = Missing OrElse fit.FPT.YTransNo <= 0 Then Return prediction.Yhat
+                Return CurveFitRoutines.TransformValue(fit.FPT.YTransNo, prediction.Yhat)
             End Function)
     End Sub
 

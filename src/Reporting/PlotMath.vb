@@ -115,7 +115,7 @@ Module PlotMath
     ''' laid out in (see PlotShapeDrawer.DrawAxis); reversed puts the first label at the last tick.
     ''' </summary>
     Sub DrawTickLabels(ByVal axis As ScatterPlots.AxisParmsType, ByRef g As Graphics, ByVal reversed As Boolean)
-        If axis.Ref.XMajor Is Nothing OrElse axis.Ref.RefLab Is Nothing OrElse axis.Ref.Label.Active = 0 Then Exit Sub
+        If axis.Ref.XMajor Is Nothing OrElse axis.Ref.RefLab Is Nothing OrElse axis.Ref.Label.Active = 0 OrElse axis.Ref.Label.Rotation Is Nothing Then Exit Sub
         Dim meta As ScatterPlots.MetaType = PlotShapeDrawer.Frame
         If meta.AxisLineLoc Is Nothing Then Exit Sub
         Dim slot As Integer = axis.Slot
