@@ -227,8 +227,8 @@ Partial Public NotInheritable Class PanelFrm
                             Dim ReportData As New Reporting.ReportData
                             ReportData.BuildReport(ProcIdNum, ControlDefs, Me)
                         Case 34
-                            Dim SpectrumReport As New Reporting.SpectrumReport
-                            SpectrumReport.LoadAndCalculate(ProcIdNum, ControlDefs, Me)
+                            Dim ARIMA11 As New ARIMA11
+                            ARIMA11.Execute(ProcIdNum, ControlDefs, Me)
                         Case 35
                             Dim RulerLayout As New Reporting.RulerLayout
                             RulerLayout.BuildReport(ProcIdNum, ControlDefs, Me)

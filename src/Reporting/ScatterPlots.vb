@@ -408,7 +408,7 @@ Partial Module ScatterPlots
 
     <Serializable()> Structure LabelSubstitutesType : Implements ICloneable
         Dim D As String
-        Dim Distribution As Double
+        Dim Distribution As String
         Dim G As String
         Dim GV As String
         Dim M As String

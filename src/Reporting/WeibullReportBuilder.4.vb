@@ -82,13 +82,13 @@ Partial Friend NotInheritable Class WeibullReportBuilder
 		' Panels and single plots are controlled by separate flags, so either, both or neither may
 		' be written.
 		If _outputFlags <> 0 Then
-			PlotWriter.WriteLinePlotPanels(pw, _dataSet.RowCount, _dataSet.GroupCount, LP, Subst, _labelOffsetA, _labelOffsetB, _
-			 _eventCount, _covariateNames, _plotSpecs, _panelForm, "")
+			PlotWriter.DrawLinePlot(pw, _dataSet.RowCount, LP, Subst, _labelOffsetA, _labelOffsetB, _
+			 _eventCount, _covariateNames, _plotSpecs, _panelForm)
 		End If
 
 		If _sectionIndex <> 0 Then
-			PlotWriter.WriteLinePlots(pw, _dataSet.RowCount, LP, Subst, _labelOffsetA, _labelOffsetB, _
-			 _eventCount, _covariateNames, _plotSpecs, _panelForm, "")
+			PlotWriter.DrawLinePlot(pw, _dataSet.RowCount, LP, Subst, _labelOffsetA, _labelOffsetB, _
+			 _eventCount, _covariateNames, _plotSpecs, _panelForm)
 		End If
 	End Sub
 
