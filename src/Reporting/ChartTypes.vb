@@ -166,7 +166,7 @@ Partial Module ChartTypes
         Dim UnKnownType As Integer
         Dim ValueLabels As Double
         Dim Vars() As Factors.FactorType
-        Dim Vt As Double
+        Dim Vt() As DataTypes.ValueType
         Dim Wg() As KMGroupRangeType
         Dim Z(,) As Double
         Dim ZAlpha As Double
@@ -484,9 +484,9 @@ Partial Module ChartTypes
         Dim xewmamax As Double
         Dim xewmamin As Double
         Dim XSigma() As Double
-        Dim zlower() As Double
-        Dim ztarget() As Double
-        Dim zupper() As Double
+        Dim zlower() As Object
+        Dim ztarget() As Object
+        Dim zupper() As Object
     End Structure
 
     <Serializable()> Structure RowRangeType

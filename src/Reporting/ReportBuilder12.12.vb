@@ -45,7 +45,7 @@ Partial Friend NotInheritable Class ReportBuilder12
         FillAverageColumn()
         For RowIndex = 1 To RowCount
             If RowIndex < RowCount Then
-                CellText = CStr(_dataSet.ReportData.Categories(0).C(RowIndex))
+                CellText = CStr(_dataSet.ReportData.Cat(0).C(RowIndex))
             Else
                 CellText = StringTable.GetString(553682)
             End If
@@ -62,7 +62,7 @@ Partial Friend NotInheritable Class ReportBuilder12
         ReportSettings.PageLayout.OutputWidth = 8 + _dataSet.GroupCount
 
         MatrixPrinter.SkipTotal = 1
-        MatrixPrinter.Page = _report.PageTitle
+        MatrixPrinter.Page = _report.Ptt
         MatrixPrinter.Dbl = DoubleFlag
         If HeaderLevels = 2 Then
             MatrixPrinter.NumHeaders = 2
@@ -98,7 +98,7 @@ Partial Friend NotInheritable Class ReportBuilder12
         For ColumnIndex = 1 To ColumnCount
             If ColumnIndex < ColumnCount Then
 
-                CellGrid(1, ColumnIndex + 1 - 1) = _dataSet.ReportData.Categories(0).C(ColumnIndex)
+                CellGrid(1, ColumnIndex + 1 - 1) = _dataSet.ReportData.Cat(0).C(ColumnIndex)
             Else
                 CellGrid(1, ColumnIndex + 1 - 1) = StringTable.GetString(553682)
             End If
