@@ -180,7 +180,7 @@ Namespace Reporting
                 ProgressReporter.DoEvents2()
                 ValidateVariables()
                 ProgressReporter.DoEvents2()
-                BasicAnalysisStats()
+                ComputeComponentRegressions()
                 ProgressReporter.DoEvents2()
 
                 NoteWriter.AppendText(_panelForm.RichTextBox_Notes, _messageTexts(140))
@@ -194,8 +194,8 @@ Namespace Reporting
                     ComputeResiduals()
                     ProgressReporter.DoEvents2()
                     NoteWriter.AppendText(_panelForm.RichTextBox_Notes, _messageTexts(140))
-                    If Retries <> 0 Then PlotStepModels(44, 45, 210)
-                    If Threads <> 0 Then PlotModelLines(52, 53, 210)
+                    If Retries <> 0 Then PlotCoefficientTrace(44, 45, 210)
+                    If Threads <> 0 Then PlotVarianceTrace(52, 53, 210)
                     If Exposure <> 0 Then
                         ' The titles use the label in the Cluster slot, which is the factor of the
                         ' current pass.
