@@ -1,6 +1,7 @@
 Namespace Reporting
 ''' <summary>
-''' The regression reports' extra page width for their term labels: labels longer than the
+''' Category coding of the regression models (ModelBuilder2.SetCategoryCoding), and the
+''' regression reports' extra page width for their term labels: labels longer than the
 ''' 12 characters the standard layout holds widen the page by one inch per 10 further characters,
 ''' up to the SkipChars limit beyond which a label takes a line of its own.
 ''' </summary>
@@ -53,6 +54,10 @@ Module RegressionSolver
     Function NewFormatVersion(ByVal count As Integer, ByVal noInt As Integer, ByRef index() As Integer, ByRef labels() As String, ByVal skipChars As Integer) As Integer
         Return GetDimension(count, noInt, index, labels, skipChars)
     End Function
+
+    Sub SetCategoryLevels(ByVal first As Integer, ByVal numNumeric As Integer, ByVal numCategorical As Integer, ByVal position As Integer, ByRef coding As CategoryModels.MLCatType, ByRef model As CategoryModels.MdlModelType)
+        ModelBuilder2.SetCategoryCoding(first, numNumeric, numCategorical, position, coding, model)
+    End Sub
 
 End Module
 End Namespace
