@@ -26,19 +26,19 @@ Partial Friend NotInheritable Class BestSubsetSelector
         Select Case LayerItems(4).Mat(0)
             Case 1
                 Data.NPred = 1
-                Data.YOrder = 1
+                Data.modelSubtype = 1
             Case 2
                 Data.NPred = 2
-                Data.YOrder = 1
+                Data.modelSubtype = 1
             Case 3
                 Data.NPred = 1
-                Data.YOrder = 0
+                Data.modelSubtype = 0
             Case 4
                 Data.NPred = 2
-                Data.YOrder = 0
+                Data.modelSubtype = 0
             Case Else
                 Data.NPred = 0
-                Data.YOrder = 0
+                Data.modelSubtype = 0
         End Select
 
         Data.DepVar = CInt(MathHelper.ReadDouble(LayerItems(125).Mat(0)))
@@ -151,8 +151,8 @@ Partial Friend NotInheritable Class BestSubsetSelector
             GoTo ERRS
         End If
         ' Slot 0 exists only in the labels array and holds a fixed label.
-        ReDim Data.ReportData.VariableLabels(Data.NVarD1)
-        Data.ReportData.VariableLabels(0) = StringTable.GetString(387269)
+        ReDim Data.ReportData.VLab(Data.NVarD1)
+        Data.ReportData.VLab(0) = StringTable.GetString(387269)
         CellWriter.AllocateLabel(Data.ReportData.Vars(Data.NAllVD1))
         For Width = 1 To Data.NumX2Vars
             CellWriter.AllocateLabel(Data.ReportData.Vars(Data.NXVars + Width))
@@ -160,7 +160,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
         ReDim Values(Data.NVarD1)
         IterationLimit = 0
         For Width = 1 To Data.NVarD1
-            Data.ReportData.VariableLabels(Width) = ColumnWriter.FormatFactor(Data.ReportData.Vars(Width), HeaderCount, 0)
+            Data.ReportData.VLab(Width) = ColumnWriter.FormatFactor(Data.ReportData.Vars(Width), HeaderCount, 0)
             Values(Width) = CType(Data.ReportData.Vars(Width).Var.Clone(), DataTypes.ValueType)
             ' The response slot is always treated as TextOrNumeric.
             If Width = Data.NAllVD1 Then Values(Width).InternalType = FENBEFEN.Enums._InternalType.TextOrNumeric
@@ -191,7 +191,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
         ' PROC_EXIT, so the cursor is restored here and the page display is not refreshed.
         If LayerItems(25).Mat(0) = 1 Then
             LayerItems(23).Mat(0) = Data.ReportData.OutModel
-            TableBuilder.PrintCode(23, Data.ReportData.OutModel, ParentPanel)
+            TableBuilder.SetPanelText(23, Data.ReportData.OutModel, ParentPanel)
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             Exit Sub
         End If

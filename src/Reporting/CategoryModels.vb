@@ -203,8 +203,10 @@ Partial Module CategoryModels
         Dim nDecimals As Integer
     End Structure
 
+    ''' <summary>One point of a density trace: the X value and the density there.</summary>
     <Serializable()> Structure DensityPoint
-        Dim Y As Double
+        Dim Density As Double
+        Dim XValue As Double
     End Structure
 
     <Serializable()> Structure DesignInputType
@@ -343,7 +345,9 @@ Partial Module CategoryModels
     End Structure
 
     <Serializable()> Structure LsLabelType
+        Dim Alpha As Double
         Dim Label As String
+        Dim Mean As Double
     End Structure
 
     <Serializable()> Structure LSMeanType : Implements ICloneable
@@ -366,6 +370,7 @@ Partial Module CategoryModels
     <Serializable()> Structure MdlModelType : Implements ICloneable
         Dim Cat() As MLCatType
         Dim CatVarIdUsed() As Integer
+        Dim COV As MLCovType
         Dim CVars() As Factors.FactorType
         Dim df() As MLDFType
         Dim FName As String
@@ -376,13 +381,20 @@ Partial Module CategoryModels
         Dim InModel As String
         Dim Intercept As Integer
         Dim MaxColumnUsed As Integer
+        Dim MaxHold() As Double
         Dim MaxOrder As Integer
+        Dim Mean() As Double
+        Dim MinHold() As Double
         Dim MyType As Integer
+        Dim MuBar As Double
+        Dim N As Integer
         Dim NoInt As Integer
         Dim NumCatVarIdUsed As Integer
         Dim NumCXVars As Integer
         Dim NumFreqs As Integer
+        Dim NumMissing As Integer
         Dim NumNXVars As Integer
+        Dim NumRows As MLCountType
         Dim NumTerms As Integer
         Dim NumTVars As Integer
         Dim NumVars As Integer
@@ -390,6 +402,12 @@ Partial Module CategoryModels
         Dim NumXVars As Integer
         Dim NumYVars As Integer
         Dim OutModel As String
+        Dim SumLogGammaY1 As Double
+        Dim SumT As Double
+        Dim SumWeights As Double
+        Dim SumY As Double
+        Dim SumYLnT As Double
+        Dim SumYLnY As Double
         Dim Terms() As MLTermType
         Dim TName As String
         Dim TPos As Integer
@@ -398,10 +416,13 @@ Partial Module CategoryModels
         Dim VariableNames As Integer
         Dim Vars() As Factors.FactorType
         Dim VLab() As String
-        Dim Vt() As Double
+        Dim Vt() As DataTypes.ValueType
         Dim XLab() As String
         Dim XLab1() As String
         Dim XLab2() As String
+        Dim XMissing As Integer
+        Dim XObs() As Object
+        Dim Xi() As Integer
         Dim XVars() As Factors.FactorType
         Dim YName As String
         Dim YPos As Integer
@@ -425,6 +446,9 @@ Partial Module CategoryModels
                 Next
             End If
             If FVars IsNot Nothing Then cloned.FVars = CType(FVars.Clone, Factors.FactorType())
+            If MaxHold IsNot Nothing Then cloned.MaxHold = CType(MaxHold.Clone, Double())
+            If Mean IsNot Nothing Then cloned.Mean = CType(Mean.Clone, Double())
+            If MinHold IsNot Nothing Then cloned.MinHold = CType(MinHold.Clone, Double())
             If Terms IsNot Nothing Then
                 cloned.Terms = CType(Terms.Clone, MLTermType())
                 For index As Integer = 0 To Terms.Length - 1
@@ -434,11 +458,13 @@ Partial Module CategoryModels
             If TVars IsNot Nothing Then cloned.TVars = CType(TVars.Clone, Factors.FactorType())
             If Vars IsNot Nothing Then cloned.Vars = CType(Vars.Clone, Factors.FactorType())
             If VLab IsNot Nothing Then cloned.VLab = CType(VLab.Clone, String())
-            If Vt IsNot Nothing Then cloned.Vt = CType(Vt.Clone, Double())
+            If Vt IsNot Nothing Then cloned.Vt = CType(Vt.Clone, DataTypes.ValueType())
             If XLab IsNot Nothing Then cloned.XLab = CType(XLab.Clone, String())
             If XLab1 IsNot Nothing Then cloned.XLab1 = CType(XLab1.Clone, String())
             If XLab2 IsNot Nothing Then cloned.XLab2 = CType(XLab2.Clone, String())
             If XVars IsNot Nothing Then cloned.XVars = CType(XVars.Clone, Factors.FactorType())
+            If Xi IsNot Nothing Then cloned.Xi = CType(Xi.Clone, Integer())
+            If XObs IsNot Nothing Then cloned.XObs = CType(XObs.Clone, Object())
             If YVars IsNot Nothing Then cloned.YVars = CType(YVars.Clone, Factors.FactorType())
             Return cloned
         End Function
@@ -484,8 +510,28 @@ Partial Module CategoryModels
         End Function
     End Structure
 
+    ''' <summary>
+    ''' Row counts of a model's data: all rows, and the rows filtered out, missing X, Y or frequency,
+    ''' kept for validation, and used in the fit.
+    ''' </summary>
     <Serializable()> Structure MLCountType
+        Dim Filtered As Integer
+        Dim FMissing As Integer
         Dim Total As Integer
+        Dim Used As Integer
+        Dim Validation As Integer
+        Dim XMissing As Integer
+        Dim YMissing As Integer
+    End Structure
+
+    ''' <summary>
+    ''' Covariate settings of a model: the covariate variables, their values per combination row.
+    ''' </summary>
+    <Serializable()> Structure MLCovType
+        Dim CovVarId() As Integer
+        Dim NumCombos As Integer
+        Dim NumCovVars As Integer
+        Dim Value(,) As Double
     End Structure
 
     <Serializable()> Structure MLDFType : Implements ICloneable
@@ -499,6 +545,7 @@ Partial Module CategoryModels
         Dim NumVars As Integer
         Dim Term As Integer
         Dim [Type] As Integer
+        Dim V As MLVarCountType
         Dim VarId() As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
@@ -518,6 +565,12 @@ Partial Module CategoryModels
         End Function
     End Structure
 
+    ''' <summary>How many class (categorical) and continuous variables a model term or column holds.</summary>
+    <Serializable()> Structure MLVarCountType
+        Dim NumClassVars As Integer
+        Dim NumContinuousVars As Integer
+    End Structure
+
     <Serializable()> Structure MLTermType : Implements ICloneable
         Dim Active As Integer
         Dim df() As Integer
@@ -528,10 +581,13 @@ Partial Module CategoryModels
         Dim NumSubTerms As Integer
         Dim NumVars As Integer
         Dim Order As Integer
+        Dim R2 As Double
         Dim SubTerms() As Integer
         Dim Terms() As Double
+        Dim Test0 As LinTestType
         Dim TestInfo As TermTestInfoType
         Dim [Type] As Integer
+        Dim V As MLVarCountType
         Dim VarId() As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
@@ -927,7 +983,7 @@ Partial Module CategoryModels
         Dim Denominator2 As Integer
         Dim Design As DesignInputType
         Dim df As Double
-        Dim DifferenceInterval As Double
+        Dim DifferenceInterval As SectionVariable.P2IntervalType
         Dim DiffFormat As String
         Dim DiffLimit1 As ConfidenceLimits.ConLimType
         Dim DiffLimit2 As ConfidenceLimits.ConLimType

@@ -2,6 +2,13 @@ Namespace Reporting
 Partial Module DataTypes
 
     ''' <summary>
+    ''' The separator between the parts of a model term or value list (kept in saved templates), and
+    ''' the one between the conditions of a filter statement.
+    ''' </summary>
+    Public Const InteractionSymbol As String = "*"
+    Public Const TermSeparator As String = ";"
+
+    ''' <summary>
     ''' One variable reference or cell value: the column (VarNo), the row, how the value is stored and
     ''' whether it is missing. Missing holds the variable's missing-value codes, text or numbers, from
     ''' index 1 to NumMissing.
@@ -94,6 +101,14 @@ Partial Module DataTypes
             Me.Decimals = decimals
         End Sub
     End Class
+
+    ''' <summary>
+    ''' How the panel grids mark their active cell: the standard look, and the looks while a grid
+    ''' has and lacks the focus.
+    ''' </summary>
+    Public ReadOnly FocusRenderer As New FarPoint.Win.Spread.FocusIndicatorRenderer()
+    Public ReadOnly ActiveFocusRenderer As New FarPoint.Win.Spread.FocusIndicatorRenderer()
+    Public ReadOnly InactiveFocusRenderer As New FarPoint.Win.Spread.FocusIndicatorRenderer()
 
 End Module
 End Namespace

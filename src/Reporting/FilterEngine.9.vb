@@ -6,7 +6,7 @@ Partial Module FilterEngine
 Public Sub PromptSaveChanges()
 	
 	With AppContext.ActiveDocument.GetForm()
-		If .DocumentState.Changed = TRUE Then
+		If .DocumentState.FilterChanged = TRUE Then
 			' The prompt appears only when the filter is not already active.
 			If NOT .DocumentState.Active Then
 				'Combine DB Selected=FALSE And FILTER into one active filter array
@@ -18,7 +18,7 @@ Public Sub PromptSaveChanges()
 				End If
 			End If
 			' Cleared whatever the answer, so the prompt is not shown again until another change.
-			.DocumentState.Changed = FALSE
+			.DocumentState.FilterChanged = FALSE
 		End If
 	End With
 End Sub
@@ -123,7 +123,7 @@ Public Function PassesRowFilter(ByVal R As Integer) As Boolean
 		Case ImportModels.FileSelection.All
 			PassesRowFilter = TRUE
 		Case ImportModels.FileSelection.Selected
-			If AppContext.ActiveDocument.GetForm().DocumentState.SelectedOnly Then
+			If AppContext.ActiveDocument.GetForm().DocumentState.Active Then
 				PassesRowFilter = IsRowAllowed(R)
 			Else
 				PassesRowFilter = TRUE

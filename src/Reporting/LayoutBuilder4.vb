@@ -209,7 +209,7 @@ Friend NotInheritable Class LayoutBuilder4
 			' Only the totals row fills a seventh cell, so this Invoke call passes one more pair
 			' than the two before it.
 			cellValues(7) = StringTable.GetString(936057)
-			ReportPrinter.Invoke(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, cellValues(7), CellFormat, ParagraphFormat)
+			ReportPrinter.WriteRow(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, cellValues(7), CellFormat, ParagraphFormat)
 			ReportPrinter.WriteBlankLine(ParagraphFormat)
 			ReportPrinter.WriteBlankLine(ParagraphFormat)
 
@@ -551,17 +551,17 @@ Friend NotInheritable Class LayoutBuilder4
 			' ratios.
 			Select Case Stats.OddsRatioCIMethod
 				Case 0
-					cellValues(2) = ValueFormatter.FormatValue(Stats.OddsRatio1.Value, ValueFormat)
-					cellValues(3) = ValueFormatter.FormatValue(Stats.OddsRatio1.Lower, ValueFormat)
-					cellValues(4) = ValueFormatter.FormatValue(Stats.OddsRatio1.Upper, ValueFormat)
+					cellValues(2) = ValueFormatter.FormatValue(Stats.OddsRatioLimits1.Value, ValueFormat)
+					cellValues(3) = ValueFormatter.FormatValue(Stats.OddsRatioLimits1.Lower, ValueFormat)
+					cellValues(4) = ValueFormatter.FormatValue(Stats.OddsRatioLimits1.Upper, ValueFormat)
 				Case 1
-					cellValues(2) = ValueFormatter.FormatValue(Stats.OddsRatio2.Value, ValueFormat)
-					cellValues(3) = ValueFormatter.FormatValue(Stats.OddsRatio2.Lower, ValueFormat)
-					cellValues(4) = ValueFormatter.FormatValue(Stats.OddsRatio2.Upper, ValueFormat)
+					cellValues(2) = ValueFormatter.FormatValue(Stats.OddsRatioLimits2.Value, ValueFormat)
+					cellValues(3) = ValueFormatter.FormatValue(Stats.OddsRatioLimits2.Lower, ValueFormat)
+					cellValues(4) = ValueFormatter.FormatValue(Stats.OddsRatioLimits2.Upper, ValueFormat)
 				Case Else
-					cellValues(2) = ValueFormatter.FormatValue(Stats.OddsRatio3.Value, ValueFormat)
-					cellValues(3) = ValueFormatter.FormatValue(Stats.OddsRatio3.Lower, ValueFormat)
-					cellValues(4) = ValueFormatter.FormatValue(Stats.OddsRatio3.Upper, ValueFormat)
+					cellValues(2) = ValueFormatter.FormatValue(Stats.OddsRatioLimits3.Value, ValueFormat)
+					cellValues(3) = ValueFormatter.FormatValue(Stats.OddsRatioLimits3.Lower, ValueFormat)
+					cellValues(4) = ValueFormatter.FormatValue(Stats.OddsRatioLimits3.Upper, ValueFormat)
 			End Select
 			' This must stay in step with the Select above: the formula column is filled only for
 			' method 0.

@@ -87,7 +87,7 @@ Partial Friend NotInheritable Class ReportBuilder12
         ReportPrinter.ApplyTabStops(_rulers(1), _report)
         ReportPrinter.ApplyFormatting(_report, 1, 1)
         ReportPrinter.ApplyTabStops(_rulers(16), _report)
-        ReportPrinter.WriteTitle2(StringTable.GetString(1109546) & _dataSet.ReportData.Categories(0).C(_rowIndex), 0, _report)
+        ReportPrinter.WriteTitle2(StringTable.GetString(1109546) & _dataSet.ReportData.Cat(0).C(_rowIndex), 0, _report)
         ReportPrinter.WriteBlankLine(_report)
 
         ReportPrinter.WriteRow(StringTable.GetString(799954), 0, StringTable.GetString(1109589), 0, StringTable.GetString(1109602), 0, StringTable.GetString(1109615), 0, StringTable.GetString(1109628), 0, StringTable.GetString(1109641), 0, StringTable.GetString(1109664), 0, StringTable.GetString(1109641), 0, StringTable.GetString(220365), 0, "", 0, _report)
@@ -124,8 +124,8 @@ Partial Friend NotInheritable Class ReportBuilder12
 
             With _resultRecord
 
-                .TruePositive = _dataSet.Counts(1, _rowIndex, _currentIndex)
-                .FalsePositive = _dataSet.Counts(0, _rowIndex, _currentIndex)
+                .TruePositive = _dataSet.CutoffCounts(1, _rowIndex, _currentIndex)
+                .FalsePositive = _dataSet.CutoffCounts(0, _rowIndex, _currentIndex)
                 .FalseNegative = _dataSet.Weights(_rowIndex) - .TruePositive
                 ' Weights(0) is treated as the grand total, so the four cells always add up to it.
                 .TrueNegative = _dataSet.Weights(0) - .TruePositive - .FalsePositive - .FalseNegative

@@ -163,5 +163,18 @@ Namespace Reporting
       Private PendingCount As Integer
       Private Version As Integer
       Private Flags As Integer
+
+    ''' <summary>The rulers the report's tables use.</summary>
+    Private Sub InitializeRulers()
+        ReportPrinter.SetStandardRulers(Rulers, 10)
+    End Sub
+
+    ''' <summary>Censoring of a row as its CensorStatus holds it (1 is a failure).</summary>
+    Private Enum CensorKind
+        RightCensored = 0
+        LeftCensored = 2
+        IntervalCensored = 3
+    End Enum
+
    End Class
 End Namespace

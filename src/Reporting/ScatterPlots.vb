@@ -385,6 +385,8 @@ Partial Module ScatterPlots
         Dim GSDesign As Double
         Dim GSDirection As Double
         Dim GSPlotType As Integer
+        ''' <summary>Whether overlapping efficacy and futility bounds are kept as solved.</summary>
+        Dim KeepOverlapped As Integer
         Dim LineUpDown() As Integer
         Dim OrigLabel() As String
 
@@ -811,16 +813,22 @@ Partial Module ScatterPlots
         Dim Label As String
         Dim NumDataPoints As Integer
         Dim XMinMax As CategoryModels.MinMaxType
-        Dim XYData() As Double
+        Dim XYData() As LinePlotPointType
         Dim YMinMax As CategoryModels.MinMaxType
     End Structure
 
     <Serializable()> Structure LinePlotLineDataType
-        Dim Groups() As PoissonModels.WeibullGroupType
+        Dim Groups() As LinePlotDataType
         Dim NumGroups As Integer
     End Structure
 
+    ''' <summary>One point of a line plot: censor 1 marks a censored time drawn as a tick.</summary>
     <Serializable()> Structure LinePlotPointType
+        Dim X As Double
+        Dim Y As Double
+        Dim Lower As Double
+        Dim Upper As Double
+        Dim Censor As Integer
     End Structure
 
     <Serializable()> Structure LineStructure : Implements ICloneable
@@ -1337,7 +1345,7 @@ Partial Module ScatterPlots
         Dim MeanLineRadius As Double
         Dim MeanLines As ActiveLineStructure
         Dim MeanSymbolRadius As Double
-        Dim MeanSymbols As Double
+        Dim MeanSymbols As SymbolGroupsStructure
         Dim Meta As MetaType
         Dim MFName As String
         Dim NumExtraLines As Double
@@ -1374,7 +1382,7 @@ Partial Module ScatterPlots
         Dim ShowReferenceCircleLabels As Integer
         Dim ShowReferenceCircleMajorTickmarks As Integer
         Dim ShowReferenceCircleMinorTickmarks As Integer
-        Dim Symbols() As SymType
+        Dim Symbols As SymbolGroupsStructure
 
         ''' <summary>
         ''' Starting values for a rose plot: four axes, the legend, titles, plot data and layout reset,
@@ -1395,7 +1403,8 @@ Partial Module ScatterPlots
             ReDim ExtraLines(0) : ReDim ExtraLineAddEnds(0) : NumExtraLines = 0
             ReDim GridLine1(1) : ReDim GridLine2(1)
             ReDim Order(0) : NumOrder = 0
-            ReDim Symbols(0)
+            Symbols.Defaults(0, FENBEFEN.Enums._ObjectNumType.Group, FENBEFEN.Enums._ObjectFormatSource.Group, 0, System.Drawing.Color.Black, 100, 0, 140, 80)
+            MeanSymbols.Defaults(0, FENBEFEN.Enums._ObjectNumType.Group, FENBEFEN.Enums._ObjectFormatSource.Group, 0, System.Drawing.Color.Red, 100, 0, 140, 80)
             Legend.Reset()
             Labs.Reset()
             PD.Reset()
@@ -1520,6 +1529,7 @@ Partial Module ScatterPlots
         Dim ShowNoInt As Double
         Dim ShowRadiusPct As Integer
         Dim VariableLabels As Integer
+        Dim XErrorInputType As FENBEFEN.Enums._UserErrorInputType
         Dim XGridValues As String
         Dim YErrorInputType As FENBEFEN.Enums._UserErrorInputType
         Dim ZType As Integer
@@ -1553,6 +1563,7 @@ Partial Module ScatterPlots
         Dim Group() As SymbolStructure
         Dim NumRefs As Integer
         Dim Ref() As SymbolRefType
+        Dim ShowSymbols As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
             Dim cloned As SymbolGroupsStructure = Me
@@ -1615,6 +1626,8 @@ Partial Module ScatterPlots
         Dim PcntSize As Integer
         Dim Radius As Double
         Dim Shape As SymbolShapeType
+        ''' <summary>The group name shown beside the symbol in the legend.</summary>
+        Dim Text As String
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
             Dim cloned As SymbolStructure = Me
