@@ -20,6 +20,11 @@ Module RegressionEngine2
         ModelBuilder2.ComputeStatistics(model, panel)
     End Sub
 
+    ''' <summary>Fresh result matrices and the centered cross products of the used rows.</summary>
+    Sub InitializeWorkspace(ByRef model As BootSettings.MRType, ByRef panel As FENBEFEN.PanelFrm)
+        RowPredictor.AccumulateCrossProducts(model, panel)
+    End Sub
+
     Sub BuildCorrelations(ByRef model As BootSettings.MRType, ByRef panel As FENBEFEN.PanelFrm)
         RowPredictor.BuildCorrelationMatrix(model, panel)
     End Sub
