@@ -286,7 +286,6 @@ Partial Module BootSettings
         Public AlphaTestsStr As String
         Public AmatYY As Double
         Public AndersonDarling As Double
-        Public Arrays As RowArraysType
         Public BT As BootType
         Public BuiltFlag As Integer
         Public C00 As Double
@@ -298,7 +297,6 @@ Partial Module BootSettings
         Public df As Double
         Public DfBetasFlag As Integer
         Public DFe As Double
-        Public DurbinWatson As DurbinWatsonType
         Public DW As DurbinWatsonType
         Public ErrorSpec As Integer
         Public FFProb As Double
@@ -323,7 +321,6 @@ Partial Module BootSettings
         Public iPD As Integer
         Public IR(,) As Integer
         Public Mat As MatrixSetType
-        Public Matrices As MatrixSetType
         Public MaxCases As Integer
         Public MaxCIndex As Integer
         Public MaxColUsed As Integer
@@ -331,7 +328,6 @@ Partial Module BootSettings
         Public MC As Integer
         Public MCY As Integer
         Public Mdl As CategoryModels.MdlModelType
-        Public Model2 As CategoryModels.MdlModelType
         Public MSE As Double
         Public MSError As Double
         Public MSModel As Double
@@ -349,7 +345,6 @@ Partial Module BootSettings
         Public NP As Integer
         Public NP1 As Integer
         Public Ntd As Grid.NormTestType
-        Public NtdMoments As Grid.NormTestType
         Public NumCXVars As Integer
         Public NumFVars As Integer
         Public NumNoMissResid As Integer
@@ -370,12 +365,10 @@ Partial Module BootSettings
         Public R2 As Double
         Public RBar As Double
         Public Rob As RobustType
-        Public Robust As RobustType
         Public RootMSE As Double
         Public Row As RowFitType
         Public RSquare As Double
         Public S As SectionVariable.StorageType
-        Public Series As SectionVariable.StorageType
         Public ShowAOVD As Integer
         Public Si As Double
         Public SkipChars As Integer
@@ -403,7 +396,6 @@ Partial Module BootSettings
         Public Function Clone() As Object Implements ICloneable.Clone
             Dim copy As MRType = Me
             copy.A = CType(A.Clone(), RowArraysType)
-            copy.Arrays = CType(Arrays.Clone(), RowArraysType)
             copy.BT = CType(BT.Clone(), BootType)
             copy.CO = CType(CO.Clone(), CochraneOrcuttType)
             If CVars IsNot Nothing Then
@@ -424,9 +416,7 @@ Partial Module BootSettings
             If IC IsNot Nothing Then copy.IC = CType(IC.Clone(), Integer(,))
             If IR IsNot Nothing Then copy.IR = CType(IR.Clone(), Integer(,))
             copy.Mat = CType(Mat.Clone(), MatrixSetType)
-            copy.Matrices = CType(Matrices.Clone(), MatrixSetType)
             copy.Mdl = CType(Mdl.Clone(), CategoryModels.MdlModelType)
-            copy.Model2 = CType(Model2.Clone(), CategoryModels.MdlModelType)
             If Oh IsNot Nothing Then copy.Oh = CType(Oh.Clone(), Integer())
             If PD IsNot Nothing Then copy.PD = CType(PD.Clone(), FENBEFEN.GeoSSDetType())
             If PS IsNot Nothing Then
@@ -436,9 +426,7 @@ Partial Module BootSettings
                 Next
             End If
             copy.Rob = CType(Rob.Clone(), RobustType)
-            copy.Robust = CType(Robust.Clone(), RobustType)
             copy.S = CType(S.Clone(), SectionVariable.StorageType)
-            copy.Series = CType(Series.Clone(), SectionVariable.StorageType)
             If Vt IsNot Nothing Then
                 copy.Vt = CType(Vt.Clone(), DataTypes.ValueType())
                 For k As Integer = 0 To Vt.GetUpperBound(0)

@@ -13,7 +13,7 @@ Namespace Reporting
             '       Open Page
             _printTarget.Ptt.Title = StringTable.GetString(1166813)
             _printTarget.Ptt.Line1a = StringTable.GetString(812119)
-            _printTarget.Ptt.Line1b = _analysis.Model2.VLab(_analysis.YPos)
+            _printTarget.Ptt.Line1b = _analysis.Mdl.VLab(_analysis.YPos)
             _printTarget.Ptt.Line2a = ""
             _printTarget.Ptt.Line2b = ""
             _printTarget.Ptt.Line3a = ""
@@ -90,7 +90,7 @@ Namespace Reporting
                 If _rowIndex Mod 100 = 0 Then
                     ProgressReporter.DoEvents2()
                 End If
-                _rowUsedValue = _analysis.Arrays.RowUsed(_rowIndex)
+                _rowUsedValue = _analysis.A.RowUsed(_rowIndex)
                 RowPredictor.ComputePrediction(_rowUsedValue, _currentRow, _analysis)
                 ' Reallocating clears every slot for each row. Slots the variant does not fill,
                 ' such as 6 in variant 3, are passed empty.

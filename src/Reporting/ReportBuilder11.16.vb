@@ -56,9 +56,9 @@ Namespace Reporting
             ' and 1 give 75 and 25, cumulative 75 then 100.
             For _rowIndex = 1 To _fontSize
                 If _analysisMode = 1 Then
-                    _maxWidth += _regressionResult.Matrices.CorrEv(_rowIndex)
+                    _maxWidth += _regressionResult.Mat.CorrEv(_rowIndex)
                 Else
-                    _maxWidth += _regressionResult.Matrices.AxxEv(_rowIndex)
+                    _maxWidth += _regressionResult.Mat.AxxEv(_rowIndex)
                 End If
             Next
             _cumulativePercent = 0
@@ -68,9 +68,9 @@ Namespace Reporting
             For _rowIndex = 1 To _fontSize
                 _indexLabels(_rowIndex) = Format(_rowIndex, "")
                 If _analysisMode = 1 Then
-                    _outputTable(_rowIndex, 1) = _regressionResult.Matrices.CorrEv(_rowIndex)
+                    _outputTable(_rowIndex, 1) = _regressionResult.Mat.CorrEv(_rowIndex)
                 Else
-                    _outputTable(_rowIndex, 1) = _regressionResult.Matrices.AxxEv(_rowIndex)
+                    _outputTable(_rowIndex, 1) = _regressionResult.Mat.AxxEv(_rowIndex)
                 End If
                 ' When the eigenvalues sum to zero or less, the percent and cumulative columns are
                 ' left at the zero that ReDim filled in.

@@ -44,7 +44,7 @@ Namespace Reporting
 
             ' The bounds run from _model.Model2.NoInt to Nax inclusive, and each position is
             ' mapped through _model.i to the coefficient index that every lookup below uses.
-            For _rowIndex2 = _model.Model2.NoInt To _model.Nax
+            For _rowIndex2 = _model.Mdl.NoInt To _model.Nax
 
                 _rowIndex = _model.i(_rowIndex2)
 
@@ -103,12 +103,12 @@ Namespace Reporting
                 _dataLabel = ""
                 ' -1.7E+308 marks a t value that is absent; in that case the adjusted value
                 ' carries the same marker and the label stays empty.
-                If (_model.Matrices.TvBeta(_rowIndex) <> -1.7E+308) Then
-                    _adjustedValue = NormalDistribution.RoundOff(0, _model.Matrices.TvBeta(_rowIndex), _model.df, _model.AlphaTests)
+                If (_model.Mat.TvBeta(_rowIndex) <> -1.7E+308) Then
+                    _adjustedValue = NormalDistribution.RoundOff(0, _model.Mat.TvBeta(_rowIndex), _model.df, _model.AlphaTests)
 
                     ' A p value equal to AlphaTests takes the first label, the same as one below
                     ' it.
-                    If (_model.Matrices.TpBeta(_rowIndex) <= _model.AlphaTests) Then
+                    If (_model.Mat.TpBeta(_rowIndex) <= _model.AlphaTests) Then
                         _dataLabel = StringTable.GetString(199614)
                     Else
                         _dataLabel = StringTable.GetString(199621)
@@ -120,12 +120,12 @@ Namespace Reporting
                 ' New Object(8) gives indices 0 to 8, and slot 0 stays Nothing because
                 ' WriteCellRow is told there are 8 cells.
                 _rowValues = New Object(8) {}
-                _rowValues(1) = _model.Model2.XLab(_rowIndex)
-                _rowValues(2) = ValueFormatter.FormatValue(_model.Matrices.Beta(_rowIndex), _model.Fmt(1))
-                _rowValues(3) = ValueFormatter.FormatValue(_model.Matrices.SeBeta(_rowIndex), _model.Fmt(10))
-                _rowValues(4) = ValueFormatter.FormatValue(_model.Matrices.StdBeta(_rowIndex), _model.Fmt(2))
-                _rowValues(5) = ValueFormatter.FormatValue(_model.Matrices.TvBeta(_rowIndex), _model.Fmt(12))
-                _rowValues(6) = ValueFormatter.FormatValue(_model.Matrices.TpBeta(_rowIndex), _model.Fmt(8))
+                _rowValues(1) = _model.Mdl.XLab(_rowIndex)
+                _rowValues(2) = ValueFormatter.FormatValue(_model.Mat.Beta(_rowIndex), _model.Fmt(1))
+                _rowValues(3) = ValueFormatter.FormatValue(_model.Mat.SeBeta(_rowIndex), _model.Fmt(10))
+                _rowValues(4) = ValueFormatter.FormatValue(_model.Mat.StdBeta(_rowIndex), _model.Fmt(2))
+                _rowValues(5) = ValueFormatter.FormatValue(_model.Mat.TvBeta(_rowIndex), _model.Fmt(12))
+                _rowValues(6) = ValueFormatter.FormatValue(_model.Mat.TpBeta(_rowIndex), _model.Fmt(8))
                 _rowValues(7) = _dataLabel
                 _rowValues(8) = If(_includeFitStats, "", ValueFormatter.FormatValue(_adjustedValue, _model.Fmt(8)))
 
@@ -154,7 +154,7 @@ Namespace Reporting
 
             ' The output width grows with the number of robust iterations, so 5 iterations give
             ' 12.
-            ReportSettings.PageLayout.OutputWidth = 7 + _model.Robust.iter
+            ReportSettings.PageLayout.OutputWidth = 7 + _model.Rob.iter
 
             _linesOnPage = 0
 
@@ -174,7 +174,7 @@ Namespace Reporting
 
             ' When _model.Robust.iter is 0 the body never runs, so no title or header is written
             ' and the closing blank line is skipped as well.
-            For _rowIndex = 0 To _model.Robust.iter - 1
+            For _rowIndex = 0 To _model.Rob.iter - 1
 
                 If (_linesOnPage = 0) Then
 
@@ -206,11 +206,11 @@ Namespace Reporting
                 ' without formatting.
                 _rowValues = New Object(6) {}
                 _rowValues(1) = _rowIndex
-                _rowValues(2) = ValueFormatter.FormatValue(_model.Robust.MaxChange(_rowIndex), _model.Fmt(12))
-                _rowValues(3) = ValueFormatter.FormatValue(_model.Robust.R25(_rowIndex), _model.Fmt(14))
-                _rowValues(4) = ValueFormatter.FormatValue(_model.Robust.R50(_rowIndex), _model.Fmt(14))
-                _rowValues(5) = ValueFormatter.FormatValue(_model.Robust.R75(_rowIndex), _model.Fmt(14))
-                _rowValues(6) = ValueFormatter.FormatValue(_model.Robust.R100(_rowIndex), _model.Fmt(14))
+                _rowValues(2) = ValueFormatter.FormatValue(_model.Rob.MaxChange(_rowIndex), _model.Fmt(12))
+                _rowValues(3) = ValueFormatter.FormatValue(_model.Rob.R25(_rowIndex), _model.Fmt(14))
+                _rowValues(4) = ValueFormatter.FormatValue(_model.Rob.R50(_rowIndex), _model.Fmt(14))
+                _rowValues(5) = ValueFormatter.FormatValue(_model.Rob.R75(_rowIndex), _model.Fmt(14))
+                _rowValues(6) = ValueFormatter.FormatValue(_model.Rob.R100(_rowIndex), _model.Fmt(14))
 
                 Call ReportPrinter.Invoke(_rowValues(1), DoubleSpaced, _
                                 _rowValues(2), DoubleSpaced, _
@@ -219,7 +219,7 @@ Namespace Reporting
                                 _rowValues(5), DoubleSpaced, _
                                 _rowValues(6), DoubleSpaced, _document)
 
-                If ((ReportSettings.PageLayout.CurrentPage = ReportSettings.PageLayout.PageLimit) Or (_rowIndex = _model.Robust.iter)) Then
+                If ((ReportSettings.PageLayout.CurrentPage = ReportSettings.PageLayout.PageLimit) Or (_rowIndex = _model.Rob.iter)) Then
                     _linesOnPage = 0
                     Call ReportPrinter.InsertPageBreakIfNeeded(_document)
                 End If

@@ -11,7 +11,7 @@ Namespace Reporting
 
             ' P counts the fitted coefficients. With Nax = 3, it is 4 when NoInt is 0 and 3 when
             ' NoInt is 1.
-            _model.P = _model.Nax + 1.0 - _model.Model2.NoInt
+            _model.P = _model.Nax + 1.0 - _model.Mdl.NoInt
             _model.NonPredictors = _model.N - _model.P
             _model.NonPredictorsMinusOne = _model.N - _model.P - 1
 
@@ -49,18 +49,18 @@ Namespace Reporting
             End If
             ' With no observations, an error is set and nothing is computed.
             If _model.Nobs > 0 Then
-                ReDim _model.Arrays.Resid(_model.Nobs)
+                ReDim _model.A.Resid(_model.Nobs)
             Else
                 _model.FormError = StringTable.GetString(897757)
                 Exit Sub
             End If
             _pageNumber = 24
             ReDim _sampleValues(_pageNumber)
-            ReDim _model.Matrices.SerialCorr(_pageNumber)
+            ReDim _model.Mat.SerialCorr(_pageNumber)
             For _rowIndex = 0 To _pageNumber
                 ' The sentinel makes lag products skip the slots not yet filled by real rows.
                 _sampleValues(_rowIndex) = -1.7E+308
-                _model.Matrices.SerialCorr(_rowIndex) = 0.0
+                _model.Mat.SerialCorr(_rowIndex) = 0.0
             Next
             ' Caps the lag count at Nobs - 5, so Nobs = 20 gives lags 0 to 15. With fewer than 5
             ' rows it turns negative and the lag loops do not run. The arrays stay sized 24, so
@@ -72,7 +72,7 @@ Namespace Reporting
             _model.AAPErrorN = 0.0
 
             For CurrentAlpha = 1 To _model.Nobs
-                _precision = _model.Arrays.RowUsed(CurrentAlpha)
+                _precision = _model.A.RowUsed(CurrentAlpha)
                 RegressionEngine2.ComputePrediction(_precision, _currentRow, _model)
                 If (CurrentAlpha Mod 200) = 0 Then
                     ProgressReporter.DoEvents2()
@@ -117,7 +117,7 @@ Namespace Reporting
                         ' Skips lags that would reach before the first row.
                         If CurrentAlpha - _rowIndex > 0 Then
                             If (_sampleValues(0) <> -1.7E+308) And (_sampleValues(_rowIndex) <> -1.7E+308) Then
-                                _model.Matrices.SerialCorr(_rowIndex) = _model.Matrices.SerialCorr(_rowIndex) + _sampleValues(0) * _sampleValues(_rowIndex)
+                                _model.Mat.SerialCorr(_rowIndex) = _model.Mat.SerialCorr(_rowIndex) + _sampleValues(0) * _sampleValues(_rowIndex)
                             End If
                         End If
                     Next
@@ -141,7 +141,7 @@ Namespace Reporting
                     If _currentRow.Interval.Residual <> -1.7E+308 Then
                         _model.NumNoMissResid = _model.NumNoMissResid + 1
                         ' Resid is 1-based and holds only non-missing residuals, packed together.
-                        _model.Arrays.Resid(_model.NumNoMissResid) = _currentRow.Interval.Residual
+                        _model.A.Resid(_model.NumNoMissResid) = _currentRow.Interval.Residual
                     End If
                 ElseIf _model.DfBetasFlag = 1 Then
                     For _rowIndex2 = 1 To _model.NaxPlusOne
@@ -149,52 +149,52 @@ Namespace Reporting
                         _matrixValues(CurrentAlpha, _rowIndex) = -1.7E+308
                     Next
                 End If
-                If _model.Series.NumSVC > 0 Then
-                    For _rowIndex = 1 To _model.Series.NumSV
-                        If _model.Series.SV(_rowIndex).Active = 1 Then
+                If _model.S.NumSVC > 0 Then
+                    For _rowIndex = 1 To _model.S.NumSV
+                        If _model.S.SV(_rowIndex).Active = 1 Then
                             Select Case _rowIndex
                                 Case 1
-                                    CellWriter.AddWeighted(_currentRow.Interval.Predicted, _precision, _model.Series.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRow.Interval.Predicted, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 2
-                                    CellWriter.AddWeighted(_currentRow.Interval.Residual, _precision, _model.Series.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRow.Interval.Residual, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 3
-                                    CellWriter.AddWeighted(_currentRow.Interval.BaselineTerm.SE, _precision, _model.Series.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRow.Interval.BaselineTerm.SE, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 4
-                                    CellWriter.AddWeighted(_currentRow.Interval.BaselineTerm.Lower, _precision, _model.Series.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRow.Interval.BaselineTerm.Lower, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 5
-                                    CellWriter.AddWeighted(_currentRow.Interval.BaselineTerm.Upper, _precision, _model.Series.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRow.Interval.BaselineTerm.Upper, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 6
-                                    CellWriter.AddWeighted(_currentRow.Interval.AlternateBounds.SE, _precision, _model.Series.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRow.Interval.AlternateBounds.SE, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 7
-                                    CellWriter.AddWeighted(_currentRow.Interval.AlternateBounds.Lower, _precision, _model.Series.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRow.Interval.AlternateBounds.Lower, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 8
-                                    CellWriter.AddWeighted(_currentRow.Interval.AlternateBounds.Upper, _precision, _model.Series.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRow.Interval.AlternateBounds.Upper, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 9
-                                    CellWriter.AddWeighted(_currentRow.Interval.StudentizedResid, _precision, _model.Series.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRow.Interval.StudentizedResid, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 10
-                                    CellWriter.AddWeighted(_currentRow.Interval.HatDiag, _precision, _model.Series.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRow.Interval.HatDiag, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 11
-                                    CellWriter.AddWeighted(_currentRow.Interval.CookD, _precision, _model.Series.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRow.Interval.CookD, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 12
-                                    CellWriter.AddWeighted(_currentRow.Interval.DfFits, _precision, _model.Series.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRow.Interval.DfFits, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 13
-                                    CellWriter.AddWeighted(_currentRow.Interval.RStudent, _precision, _model.Series.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRow.Interval.RStudent, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 14
-                                    CellWriter.AddWeighted(_currentRow.Interval.CovRatio, _precision, _model.Series.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRow.Interval.CovRatio, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 15
-                                    If _model.Robust.Active = 0 Then Exit Select
-                                    CellWriter.AddWeighted(_currentRow.RobustWeight, _precision, _model.Series.SV(_rowIndex).FCol)
+                                    If _model.Rob.Active = 0 Then Exit Select
+                                    CellWriter.AddWeighted(_currentRow.RobustWeight, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 16 'dfbetas all
                                     ' Offsets from NoInt so the first DfBetas value always lands
                                     ' in FCol.
-                                    For _startIndex = _model.Model2.NoInt To _model.Nax
+                                    For _startIndex = _model.Mdl.NoInt To _model.Nax
                                         _labelCount = _model.i(_startIndex)
-                                        CellWriter.AddWeighted(_currentRow.Interval.DfBetas(_labelCount), _precision, _model.Series.SV(_rowIndex).FCol + _startIndex - _model.Model2.NoInt)
+                                        CellWriter.AddWeighted(_currentRow.Interval.DfBetas(_labelCount), _precision, _model.S.SV(_rowIndex).FCol + _startIndex - _model.Mdl.NoInt)
                                     Next
                                 Case 19 'x matrix
                                     For _startIndex = 1 To _model.Nax
                                         _labelCount = _model.i(_startIndex)
-                                        CellWriter.AddWeighted(_currentRow.Data.Xd(_labelCount), _precision, _model.Series.SV(_rowIndex).FCol + _startIndex - 1)
+                                        CellWriter.AddWeighted(_currentRow.Data.Xd(_labelCount), _precision, _model.S.SV(_rowIndex).FCol + _startIndex - 1)
                                     Next
                             End Select
                         End If
@@ -203,28 +203,28 @@ Namespace Reporting
 
             Next
 
-            If _model.Series.NumSVC > 0 Then
+            If _model.S.NumSVC > 0 Then
 
                 ' The inverse is prepared only when one of the two matrix outputs is requested.
-                If (_model.Series.SV(17).Active = 1) Or (_model.Series.SV(18).Active = 1) Then RowPredictor.PrepareInverseMatrix(_model)
+                If (_model.S.SV(17).Active = 1) Or (_model.S.SV(18).Active = 1) Then RowPredictor.PrepareInverseMatrix(_model)
 
-                If _model.Series.SV(17).Active = 1 Then
-                    For _rowIndex = 1 To _model.Nax + Math.Abs(_model.Model2.Intercept)
-                        For _labelCount = 1 To _model.Nax + Math.Abs(_model.Model2.Intercept)
-                            CellWriter.AddWeighted(_model.Matrices.XXI(_rowIndex, _labelCount), _labelCount, _model.Series.SV(17).FCol + _rowIndex - 1)
+                If _model.S.SV(17).Active = 1 Then
+                    For _rowIndex = 1 To _model.Nax + Math.Abs(_model.Mdl.Intercept)
+                        For _labelCount = 1 To _model.Nax + Math.Abs(_model.Mdl.Intercept)
+                            CellWriter.AddWeighted(_model.Mat.XXI(_rowIndex, _labelCount), _labelCount, _model.S.SV(17).FCol + _rowIndex - 1)
                         Next
                     Next
                 End If
 
-                If _model.Series.SV(18).Active = 1 Then
-                    For _rowIndex = 1 To _model.Nax + Math.Abs(_model.Model2.Intercept)
-                        For _labelCount = 1 To _model.Nax + Math.Abs(_model.Model2.Intercept)
+                If _model.S.SV(18).Active = 1 Then
+                    For _rowIndex = 1 To _model.Nax + Math.Abs(_model.Mdl.Intercept)
+                        For _labelCount = 1 To _model.Nax + Math.Abs(_model.Mdl.Intercept)
                             ' Each entry is XXI times Mse. A negative Mse writes the missing
                             ' marker instead.
                             If _model.Mse >= 0 Then
-                                CellWriter.AddWeighted(_model.Matrices.XXI(_rowIndex, _labelCount) * _model.Mse, _labelCount, _model.Series.SV(18).FCol + _rowIndex - 1)
+                                CellWriter.AddWeighted(_model.Mat.XXI(_rowIndex, _labelCount) * _model.Mse, _labelCount, _model.S.SV(18).FCol + _rowIndex - 1)
                             Else
-                                CellWriter.AddWeighted(-1.7E+308, _labelCount, _model.Series.SV(18).FCol + _rowIndex - 1)
+                                CellWriter.AddWeighted(-1.7E+308, _labelCount, _model.S.SV(18).FCol + _rowIndex - 1)
                             End If
                         Next
                     Next
@@ -241,23 +241,23 @@ Namespace Reporting
             ' Divides each lag sum by the lag-0 sum, leaving lag 0 as the raw sum. It is skipped
             ' when lag 0 is at or below Epsilon, to avoid dividing by zero. Example: lag-0 sum 50
             ' and lag-1 sum 10 give 0.2.
-            If _model.Matrices.SerialCorr(0) > ReportSettings.Epsilon Then
+            If _model.Mat.SerialCorr(0) > ReportSettings.Epsilon Then
                 For _rowIndex = 1 To _pageNumber
-                    If Not IsNothing(_model.Matrices.SerialCorr(_rowIndex)) Then _model.Matrices.SerialCorr(_rowIndex) = _model.Matrices.SerialCorr(_rowIndex) / _model.Matrices.SerialCorr(0)
+                    If Not IsNothing(_model.Mat.SerialCorr(_rowIndex)) Then _model.Mat.SerialCorr(_rowIndex) = _model.Mat.SerialCorr(_rowIndex) / _model.Mat.SerialCorr(0)
                 Next
             End If
 
             NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(597571))
-            NonparametricTests.Initialize(_model.NtdMoments)
+            NonparametricTests.Initialize(_model.Ntd)
             If _model.NumNoMissResid > 0 Then
                 ' Trims Resid to the filled count. Moments are taken before sorting; the two
                 ' normality tests receive the sorted residuals.
-                ReDim Preserve _model.Arrays.Resid(_model.NumNoMissResid)
-                HypothesisTests.ComputeRankMoments(_model.NumNoMissResid, _model.Arrays.Resid, 0, _model.NtdMoments.MaxMoments, _model.Matrices.SsResid, _model.Matrices.MuResid, _panel)
-                NonparametricTests.Release(_model.NumNoMissResid, _model.Matrices.SsResid, _model.Matrices.MuResid, _model.NtdMoments)
-                ArraySorter.Sort(_model.NumNoMissResid, _model.Arrays.Resid)
-                Sampler.ComputeWilkProb(_model.NumNoMissResid, _model.Arrays.Resid, _model.SWilk, _model.SWilkProb, _legendPosition)
-                Sampler.AndersonDarling(_model.NumNoMissResid, _model.Arrays.Resid, 2, _model.AndersonDarling, _model.ADProb, _legendPosition)
+                ReDim Preserve _model.A.Resid(_model.NumNoMissResid)
+                HypothesisTests.ComputeRankMoments(_model.NumNoMissResid, _model.A.Resid, 0, _model.Ntd.MaxMoments, _model.Mat.SsResid, _model.Mat.MuResid, _panel)
+                NonparametricTests.Release(_model.NumNoMissResid, _model.Mat.SsResid, _model.Mat.MuResid, _model.Ntd)
+                ArraySorter.Sort(_model.NumNoMissResid, _model.A.Resid)
+                Sampler.ComputeWilkProb(_model.NumNoMissResid, _model.A.Resid, _model.SWilk, _model.SWilkProb, _legendPosition)
+                Sampler.AndersonDarling(_model.NumNoMissResid, _model.A.Resid, 2, _model.AndersonDarling, _model.ADProb, _legendPosition)
                 ProgressReporter.DoEvents2()
 
             End If
@@ -273,9 +273,9 @@ Namespace Reporting
             If Math.Abs(_densityFactor) > ReportSettings.Epsilon Then
                 ' Example: a squared-difference sum of 30 over a squared-residual sum of 15 gives
                 ' 2.
-                _model.DurbinWatson.DW = _markerRadius / _densityFactor    'DW approx=Sum(res[t]-res[t-1])^2 / sum(res[t]^2)
+                _model.DW.DW = _markerRadius / _densityFactor    'DW approx=Sum(res[t]-res[t-1])^2 / sum(res[t]^2)
             Else
-                _model.DurbinWatson.DW = -1.7E+308
+                _model.DW.DW = -1.7E+308
             End If
 
         End Sub

@@ -56,21 +56,21 @@ Partial Friend NotInheritable Class ReportBuilder22
                 _rowValues(3) = ValueFormatter.FormatValue(Results.Mse, Results.Fmt(6))
                 _rowValues(1) = StringTable.GetString(862792)
             Else
-                _rowValues(1) = Results.Model2.XLab(_rowIndex)
-                If MathHelper.MissingFlag(Results.Matrices.LastSS(_rowIndex)) = 0 Then
+                _rowValues(1) = Results.Mdl.XLab(_rowIndex)
+                If MathHelper.MissingFlag(Results.Mat.LastSS(_rowIndex)) = 0 Then
                     ' R-square with this term's SS taken out of the model, e.g. (80 - 10) / 100 =
                     ' 0.70.
-                    _rowValues(2) = ValueFormatter.FormatValue((Results.SSModel - Results.Matrices.LastSS(_rowIndex)) / Results.SSTotal, Results.Fmt(2))
+                    _rowValues(2) = ValueFormatter.FormatValue((Results.SSModel - Results.Mat.LastSS(_rowIndex)) / Results.SSTotal, Results.Fmt(2))
                     ' Residual SS plus this term's SS, over one more degree of freedom, e.g. (100
                     ' - 80 + 10) / (20 + 1) ≈ 1.43.
-                    _rowValues(3) = ValueFormatter.FormatValue((Results.SSTotal - Results.SSModel + Results.Matrices.LastSS(_rowIndex)) / (Results.df + 1), Results.Fmt(6))
+                    _rowValues(3) = ValueFormatter.FormatValue((Results.SSTotal - Results.SSModel + Results.Mat.LastSS(_rowIndex)) / (Results.df + 1), Results.Fmt(6))
                     If Results.Mse > 0 Then
                         ' Left blank unless Mse is positive.
-                        _rowValues(4) = ValueFormatter.FormatValue(Results.Nax - 1 + (Results.Matrices.TvBeta(_rowIndex) * Results.Matrices.TvBeta(_rowIndex)), Results.Fmt(12))
+                        _rowValues(4) = ValueFormatter.FormatValue(Results.Nax - 1 + (Results.Mat.TvBeta(_rowIndex) * Results.Mat.TvBeta(_rowIndex)), Results.Fmt(12))
                     End If
-                    _rowValues(5) = ValueFormatter.FormatValue(Results.Matrices.TpBeta(_rowIndex), Results.Fmt(8))
+                    _rowValues(5) = ValueFormatter.FormatValue(Results.Mat.TpBeta(_rowIndex), Results.Fmt(8))
                     ' 1 - 1/VIF, e.g. a VIF of 4 gives 0.75. The > 0 test avoids dividing by zero.
-                    If Results.Matrices.vif(_rowIndex) > 0 Then _rowValues(6) = ValueFormatter.FormatValue(1 - 1 / Results.Matrices.vif(_rowIndex), Results.Fmt(8))
+                    If Results.Mat.vif(_rowIndex) > 0 Then _rowValues(6) = ValueFormatter.FormatValue(1 - 1 / Results.Mat.vif(_rowIndex), Results.Fmt(8))
                 End If
             End If
 
@@ -156,9 +156,9 @@ Partial Friend NotInheritable Class ReportBuilder22
         _axisLabelSize = 0
         For _rowIndex = 1 To ActiveCount
             If ReportMode = 1 Then
-                _axisLabelSize = _axisLabelSize + Results.Matrices.CorrEv(_rowIndex)
+                _axisLabelSize = _axisLabelSize + Results.Mat.CorrEv(_rowIndex)
             Else
-                _axisLabelSize = _axisLabelSize + Results.Matrices.AxxEv(_rowIndex)
+                _axisLabelSize = _axisLabelSize + Results.Mat.AxxEv(_rowIndex)
             End If
         Next
 
@@ -173,9 +173,9 @@ Partial Friend NotInheritable Class ReportBuilder22
 
             'eigenvalues
             If ReportMode = 1 Then
-                ResultTable(_rowIndex, 1) = Results.Matrices.CorrEv(_rowIndex)
+                ResultTable(_rowIndex, 1) = Results.Mat.CorrEv(_rowIndex)
             Else
-                ResultTable(_rowIndex, 1) = Results.Matrices.AxxEv(_rowIndex)
+                ResultTable(_rowIndex, 1) = Results.Mat.AxxEv(_rowIndex)
             End If
 
             'percent

@@ -7,7 +7,7 @@ Partial Friend NotInheritable Class ReportBuilder24
 
         ' Parameter count includes the intercept unless NoInt removes it, e.g. Nax=3 with NoInt=0
         ' gives P=4 and with NoInt=1 gives P=3.
-        _modelResults.P = _modelResults.Nax + 1.0 - _modelResults.Model2.NoInt
+        _modelResults.P = _modelResults.Nax + 1.0 - _modelResults.Mdl.NoInt
         _modelResults.NonPredictors = _modelResults.N - _modelResults.P
         _modelResults.NonPredictorsMinusOne = _modelResults.N - _modelResults.P - 1
         _sectionWidth = 0
@@ -42,7 +42,7 @@ Partial Friend NotInheritable Class ReportBuilder24
         ' With no observations the method stops after setting FormError, leaving the PRESS totals
         ' at zero.
         If _modelResults.Nobs > 0 Then
-            ReDim _modelResults.Arrays.Resid(_modelResults.Nobs)
+            ReDim _modelResults.A.Resid(_modelResults.Nobs)
         Else
             _modelResults.FormError = StringTable.GetString(897757)
             Exit Sub
@@ -52,10 +52,10 @@ Partial Friend NotInheritable Class ReportBuilder24
         ' 25 entries.
         _columnWidth = 24
         ReDim _residuals(_columnWidth)
-        ReDim _modelResults.Matrices.SerialCorr(_columnWidth)
+        ReDim _modelResults.Mat.SerialCorr(_columnWidth)
         For _rowIndex = 0 To _columnWidth
             _residuals(_rowIndex) = -1.7E+308
-            _modelResults.Matrices.SerialCorr(_rowIndex) = 0
+            _modelResults.Mat.SerialCorr(_rowIndex) = 0
         Next _rowIndex
 
         ' Keeps at least five more observations than lags, e.g. Nobs=20 allows 15 lags. With fewer
@@ -68,7 +68,7 @@ Partial Friend NotInheritable Class ReportBuilder24
         _modelResults.AAPError = 0
         _modelResults.AAPErrorN = 0
         For _alphaIndex = 1 To _modelResults.Nobs
-            _cursorIndex = _modelResults.Arrays.RowUsed(_alphaIndex)
+            _cursorIndex = _modelResults.A.RowUsed(_alphaIndex)
             RegressionEngine2.ComputePrediction(_cursorIndex, _currentObs, _modelResults)
 
             ' Every 200 rows the UI is given time and the current row is noted.
@@ -113,7 +113,7 @@ Partial Friend NotInheritable Class ReportBuilder24
                 For _rowIndex = 0 To _columnWidth
                     ' Lag k is added only once k earlier rows exist and both residuals are
                     ' present. Lag 0 builds the sum of squares that later serves as the divisor.
-                    If (_alphaIndex - _rowIndex > 0) AndAlso ((_residuals(0) <> -1.7E+308) And (_residuals(_rowIndex) <> -1.7E+308)) Then _modelResults.Matrices.SerialCorr(_rowIndex) = _modelResults.Matrices.SerialCorr(_rowIndex) + _residuals(0) * _residuals(_rowIndex)
+                    If (_alphaIndex - _rowIndex > 0) AndAlso ((_residuals(0) <> -1.7E+308) And (_residuals(_rowIndex) <> -1.7E+308)) Then _modelResults.Mat.SerialCorr(_rowIndex) = _modelResults.Mat.SerialCorr(_rowIndex) + _residuals(0) * _residuals(_rowIndex)
                 Next _rowIndex
                 ' Rows whose hat value is at or below Epsilon, or at or above 1, are left out of
                 ' PRESS and out of both Durbin-Watson sums.
@@ -129,7 +129,7 @@ Partial Friend NotInheritable Class ReportBuilder24
                     _modelResults.NumNoMissResid = _modelResults.NumNoMissResid + 1
                     ' Resid is filled from index 1, with only non-missing residuals packed
                     ' together.
-                    _modelResults.Arrays.Resid(_modelResults.NumNoMissResid) = _currentObs.Interval.Resid
+                    _modelResults.A.Resid(_modelResults.NumNoMissResid) = _currentObs.Interval.Resid
                 End If
             ElseIf _modelResults.DfBetasFlag = 1 Then
                 For LoopIndex = 1 To _modelResults.NaxPlusOne
@@ -138,39 +138,39 @@ Partial Friend NotInheritable Class ReportBuilder24
                 Next LoopIndex
             End If
 
-            If _modelResults.Series.NumSVC > 0 Then
-                For _rowIndex = 1 To _modelResults.Series.NumSV
-                    If _modelResults.Series.SV(_rowIndex).Active = 1 Then
+            If _modelResults.S.NumSVC > 0 Then
+                For _rowIndex = 1 To _modelResults.S.NumSV
+                    If _modelResults.S.SV(_rowIndex).Active = 1 Then
                         Select Case _rowIndex
-                            Case 1 : CellWriter.AddWeighted(_currentObs.Interval.Y, _cursorIndex, _modelResults.Series.SV(_rowIndex).FCol)
-                            Case 2 : CellWriter.AddWeighted(_currentObs.Interval.Resid, _cursorIndex, _modelResults.Series.SV(_rowIndex).FCol)
-                            Case 3 : CellWriter.AddWeighted(_currentObs.Interval.BaselineTerm.SE, _cursorIndex, _modelResults.Series.SV(_rowIndex).FCol)
-                            Case 4 : CellWriter.AddWeighted(_currentObs.Interval.BaselineTerm.Lower, _cursorIndex, _modelResults.Series.SV(_rowIndex).FCol)
-                            Case 5 : CellWriter.AddWeighted(_currentObs.Interval.BaselineTerm.Upper, _cursorIndex, _modelResults.Series.SV(_rowIndex).FCol)
-                            Case 6 : CellWriter.AddWeighted(_currentObs.Interval.AlternateBounds.SE, _cursorIndex, _modelResults.Series.SV(_rowIndex).FCol)
-                            Case 7 : CellWriter.AddWeighted(_currentObs.Interval.AlternateBounds.Lower, _cursorIndex, _modelResults.Series.SV(_rowIndex).FCol)
-                            Case 8 : CellWriter.AddWeighted(_currentObs.Interval.AlternateBounds.Upper, _cursorIndex, _modelResults.Series.SV(_rowIndex).FCol)
-                            Case 9 : CellWriter.AddWeighted(_currentObs.Interval.DiffP, _cursorIndex, _modelResults.Series.SV(_rowIndex).FCol)
-                            Case 10 : CellWriter.AddWeighted(_currentObs.Interval.Hat, _cursorIndex, _modelResults.Series.SV(_rowIndex).FCol)
-                            Case 11 : CellWriter.AddWeighted(_currentObs.Interval.DiffB, _cursorIndex, _modelResults.Series.SV(_rowIndex).FCol)
-                            Case 12 : CellWriter.AddWeighted(_currentObs.Interval.DiffY, _cursorIndex, _modelResults.Series.SV(_rowIndex).FCol)
-                            Case 13 : CellWriter.AddWeighted(_currentObs.Interval.CooksD, _cursorIndex, _modelResults.Series.SV(_rowIndex).FCol)
-                            Case 14 : CellWriter.AddWeighted(_currentObs.Interval.CovRatio, _cursorIndex, _modelResults.Series.SV(_rowIndex).FCol)
+                            Case 1 : CellWriter.AddWeighted(_currentObs.Interval.Y, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 2 : CellWriter.AddWeighted(_currentObs.Interval.Resid, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 3 : CellWriter.AddWeighted(_currentObs.Interval.BaselineTerm.SE, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 4 : CellWriter.AddWeighted(_currentObs.Interval.BaselineTerm.Lower, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 5 : CellWriter.AddWeighted(_currentObs.Interval.BaselineTerm.Upper, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 6 : CellWriter.AddWeighted(_currentObs.Interval.AlternateBounds.SE, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 7 : CellWriter.AddWeighted(_currentObs.Interval.AlternateBounds.Lower, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 8 : CellWriter.AddWeighted(_currentObs.Interval.AlternateBounds.Upper, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 9 : CellWriter.AddWeighted(_currentObs.Interval.DiffP, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 10 : CellWriter.AddWeighted(_currentObs.Interval.Hat, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 11 : CellWriter.AddWeighted(_currentObs.Interval.DiffB, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 12 : CellWriter.AddWeighted(_currentObs.Interval.DiffY, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 13 : CellWriter.AddWeighted(_currentObs.Interval.CooksD, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 14 : CellWriter.AddWeighted(_currentObs.Interval.CovRatio, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
                             Case 15
-                                If _modelResults.Robust.Active <> 0 Then
-                                    CellWriter.AddWeighted(_currentObs.RobPredSE, _cursorIndex, _modelResults.Series.SV(_rowIndex).FCol)
+                                If _modelResults.Rob.Active <> 0 Then
+                                    CellWriter.AddWeighted(_currentObs.RobPredSE, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
                                 End If
                             Case 16
                                 ' One column per term, starting at FCol. When the intercept is
                                 ' kept (NoInt=0), term 0 goes in FCol itself.
-                                For _firstIndex = _modelResults.Model2.NoInt To _modelResults.Nax
+                                For _firstIndex = _modelResults.Mdl.NoInt To _modelResults.Nax
                                     _labelDecimals = _modelResults.i(_firstIndex)
-                                    CellWriter.AddWeighted(_currentObs.Interval.DfBetas(_labelDecimals), _cursorIndex, _modelResults.Series.SV(_rowIndex).FCol + _firstIndex - _modelResults.Model2.NoInt)
+                                    CellWriter.AddWeighted(_currentObs.Interval.DfBetas(_labelDecimals), _cursorIndex, _modelResults.S.SV(_rowIndex).FCol + _firstIndex - _modelResults.Mdl.NoInt)
                                 Next _firstIndex
                             Case 19
                                 For _firstIndex = 1 To _modelResults.Nax
                                     _labelDecimals = _modelResults.i(_firstIndex)
-                                    CellWriter.AddWeighted(_currentObs.Predictors.Xd(_labelDecimals), _cursorIndex, _modelResults.Series.SV(_rowIndex).FCol + _firstIndex - 1)
+                                    CellWriter.AddWeighted(_currentObs.Predictors.Xd(_labelDecimals), _cursorIndex, _modelResults.S.SV(_rowIndex).FCol + _firstIndex - 1)
                                 Next _firstIndex
                         End Select
                     End If
@@ -182,30 +182,30 @@ Partial Friend NotInheritable Class ReportBuilder24
 
         ' Options 17 and 18 are whole matrices rather than per-row values, so they are written
         ' once after the row loop. The shared inverse is prepared if either one is active.
-        If (_modelResults.Series.NumSVC > 0) Then
-            If _modelResults.Series.SV(17).Active = 1 Or _modelResults.Series.SV(18).Active = 1 Then
+        If (_modelResults.S.NumSVC > 0) Then
+            If _modelResults.S.SV(17).Active = 1 Or _modelResults.S.SV(18).Active = 1 Then
                 RowPredictor.PrepareInverseMatrix(_modelResults)
             End If
 
-            If _modelResults.Series.SV(17).Active = 1 Then
-                For _rowIndex = 1 To _modelResults.Nax + System.Math.Abs(_modelResults.Model2.Intercept)
-                    For _labelDecimals = 1 To _modelResults.Nax + System.Math.Abs(_modelResults.Model2.Intercept)
-                        CellWriter.AddWeighted(_modelResults.Matrices.XXI(_rowIndex, _labelDecimals), _labelDecimals, _modelResults.Series.SV(17).FCol + _rowIndex - 1)
+            If _modelResults.S.SV(17).Active = 1 Then
+                For _rowIndex = 1 To _modelResults.Nax + System.Math.Abs(_modelResults.Mdl.Intercept)
+                    For _labelDecimals = 1 To _modelResults.Nax + System.Math.Abs(_modelResults.Mdl.Intercept)
+                        CellWriter.AddWeighted(_modelResults.Mat.XXI(_rowIndex, _labelDecimals), _labelDecimals, _modelResults.S.SV(17).FCol + _rowIndex - 1)
                     Next _labelDecimals
                 Next _rowIndex
             End If
 
-            If _modelResults.Series.SV(18).Active = 1 Then 'XtXInverse*MSE 
-                For _rowIndex = 1 To _modelResults.Nax + System.Math.Abs(_modelResults.Model2.Intercept)
-                    For _labelDecimals = 1 To _modelResults.Nax + System.Math.Abs(_modelResults.Model2.Intercept)
+            If _modelResults.S.SV(18).Active = 1 Then 'XtXInverse*MSE 
+                For _rowIndex = 1 To _modelResults.Nax + System.Math.Abs(_modelResults.Mdl.Intercept)
+                    For _labelDecimals = 1 To _modelResults.Nax + System.Math.Abs(_modelResults.Mdl.Intercept)
                         Dim CCol As Double
                         ' A negative MSE writes the missing marker instead of a scaled matrix.
                         If _modelResults.Mse >= 0 Then
-                            CCol = _modelResults.Matrices.XXI(_rowIndex, _labelDecimals) * _modelResults.Mse
-                            CellWriter.AddWeighted(CCol, _labelDecimals, _modelResults.Series.SV(18).FCol + _rowIndex - 1)
+                            CCol = _modelResults.Mat.XXI(_rowIndex, _labelDecimals) * _modelResults.Mse
+                            CellWriter.AddWeighted(CCol, _labelDecimals, _modelResults.S.SV(18).FCol + _rowIndex - 1)
                         Else
                             CCol = -1.7E+308
-                            CellWriter.AddWeighted(CCol, _labelDecimals, _modelResults.Series.SV(18).FCol + _rowIndex - 1)
+                            CellWriter.AddWeighted(CCol, _labelDecimals, _modelResults.S.SV(18).FCol + _rowIndex - 1)
                         End If
                     Next _labelDecimals
                 Next _rowIndex
@@ -219,10 +219,10 @@ Partial Friend NotInheritable Class ReportBuilder24
 
         ' Dividing by the lag-0 sum of squares gives autocorrelations. When that sum is near zero
         ' the lags stay as raw sums.
-        If _modelResults.Matrices.SerialCorr(0) > ReportSettings.Epsilon Then
+        If _modelResults.Mat.SerialCorr(0) > ReportSettings.Epsilon Then
             For _rowIndex = 1 To _columnWidth
-                If Not IsNothing(_modelResults.Matrices.SerialCorr(_rowIndex)) Then
-                    _modelResults.Matrices.SerialCorr(_rowIndex) /= _modelResults.Matrices.SerialCorr(0)
+                If Not IsNothing(_modelResults.Mat.SerialCorr(_rowIndex)) Then
+                    _modelResults.Mat.SerialCorr(_rowIndex) /= _modelResults.Mat.SerialCorr(0)
                 End If
             Next _rowIndex
         End If
@@ -230,19 +230,19 @@ Partial Friend NotInheritable Class ReportBuilder24
 
         NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(597571))
 
-        NonparametricTests.Initialize(_modelResults.NtdMoments)
+        NonparametricTests.Initialize(_modelResults.Ntd)
         If _modelResults.NumNoMissResid > 0 Then
             ' The array is trimmed so the tests see only the packed, non-missing residuals.
-            ReDim Preserve _modelResults.Arrays.Resid(_modelResults.NumNoMissResid)
+            ReDim Preserve _modelResults.A.Resid(_modelResults.NumNoMissResid)
             ' The parenthesised count is passed by value, so the callee cannot change
             ' NumNoMissResid.
-            HypothesisTests.ComputeRankMoments((_modelResults.NumNoMissResid), _modelResults.Arrays.Resid, 0, _modelResults.NtdMoments.MaxMoments, _modelResults.Matrices.SsResid, _modelResults.Matrices.MuResid, _panelForm)
-            NonparametricTests.Release((_modelResults.NumNoMissResid), _modelResults.Matrices.SsResid, _modelResults.Matrices.MuResid, _modelResults.NtdMoments)
+            HypothesisTests.ComputeRankMoments((_modelResults.NumNoMissResid), _modelResults.A.Resid, 0, _modelResults.Ntd.MaxMoments, _modelResults.Mat.SsResid, _modelResults.Mat.MuResid, _panelForm)
+            NonparametricTests.Release((_modelResults.NumNoMissResid), _modelResults.Mat.SsResid, _modelResults.Mat.MuResid, _modelResults.Ntd)
             ' Sorting comes after the moment calculation and before the Shapiro-Wilk and
             ' Anderson-Darling tests, which work on the ordered sample.
-            ArraySorter.Sort(_modelResults.NumNoMissResid, _modelResults.Arrays.Resid)
-            Sampler.ComputeWilkProb((_modelResults.NumNoMissResid), _modelResults.Arrays.Resid, _modelResults.SWilk, _modelResults.SWilkProb, _topMargin)
-            Sampler.AndersonDarling((_modelResults.NumNoMissResid), _modelResults.Arrays.Resid, 2, _modelResults.AndersonDarling, _modelResults.ADProb, _topMargin)
+            ArraySorter.Sort(_modelResults.NumNoMissResid, _modelResults.A.Resid)
+            Sampler.ComputeWilkProb((_modelResults.NumNoMissResid), _modelResults.A.Resid, _modelResults.SWilk, _modelResults.SWilkProb, _topMargin)
+            Sampler.AndersonDarling((_modelResults.NumNoMissResid), _modelResults.A.Resid, 2, _modelResults.AndersonDarling, _modelResults.ADProb, _topMargin)
             ProgressReporter.DoEvents2()
         End If
 
@@ -256,9 +256,9 @@ Partial Friend NotInheritable Class ReportBuilder24
         ' For example, residuals 1, -1, 2 give (4+9)/(1+1+4) ≈ 2.17. The value is missing when the
         ' sum of squares is near zero.
         If Math.Abs(_sectionWidth) > ReportSettings.Epsilon Then
-            _modelResults.DurbinWatson.DW = _plotSpacing / _sectionWidth
+            _modelResults.DW.DW = _plotSpacing / _sectionWidth
         Else
-            _modelResults.DurbinWatson.DW = -1.7E+308
+            _modelResults.DW.DW = -1.7E+308
         End If
     End Sub
 

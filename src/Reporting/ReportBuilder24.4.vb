@@ -17,7 +17,7 @@ Partial Friend NotInheritable Class ReportBuilder24
         ' For table 5 the row estimate is Nobs times WCut, e.g. 200 observations with WCut 3 count
         ' as 600 rows against MaxRows; over the limit, nothing is written.
         If _rulerCount = 5 Then
-            If _modelResults.Nobs * _modelResults.Robust.WCut > ReportSettings.MaxRows Then Exit Sub
+            If _modelResults.Nobs * _modelResults.Rob.WCut > ReportSettings.MaxRows Then Exit Sub
         ElseIf _modelResults.Nobs > ReportSettings.MaxRows Then
             Exit Sub
         End If
@@ -62,7 +62,7 @@ Partial Friend NotInheritable Class ReportBuilder24
                 NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(906080) & _alphaIndex & StringTable.GetString(325985) & _modelResults.Nobs)
             End If
             ' The stored row number may be negative; only its absolute value is printed.
-            _cursorIndex = _modelResults.Arrays.RowUsed(_alphaIndex)
+            _cursorIndex = _modelResults.A.RowUsed(_alphaIndex)
             RegressionEngine2.ComputePrediction(_cursorIndex, _currentObs, _modelResults)
             ' Reallocating clears every cell, so a cell left unset below prints blank instead of
             ' the previous row's value.
@@ -94,7 +94,7 @@ Partial Friend NotInheritable Class ReportBuilder24
                             ' confidence level prefixes the lower and upper limit headings.
                             ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, _modelResults.ConfLevelStr & StringTable.GetString(912599), 0, _modelResults.ConfLevelStr & StringTable.GetString(912614), 0, _header)
                             ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, StringTable.GetString(906141), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, _header)
-                            ReportPrinter.Invoke(StringTable.GetString(553675), 0, _modelResults.Model2.VLab(_modelResults.YPos), 0, _modelResults.Model2.VLab(_modelResults.YPos), 0, StringTable.GetString(568862), 0, StringTable.GetString(797841), 0, StringTable.GetString(797841), 0, _header)
+                            ReportPrinter.Invoke(StringTable.GetString(553675), 0, _modelResults.Mdl.VLab(_modelResults.YPos), 0, _modelResults.Mdl.VLab(_modelResults.YPos), 0, StringTable.GetString(568862), 0, StringTable.GetString(797841), 0, StringTable.GetString(797841), 0, _header)
                             ReportPrinter.ApplyFormatting(_header, 0, 0)
                         End If
                         _linesOnPage = _linesOnPage + 1
@@ -125,7 +125,7 @@ Partial Friend NotInheritable Class ReportBuilder24
                             ReportPrinter.ApplyFormatting(_header, 1, 0)
                             ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, _modelResults.ConfLevelStr & StringTable.GetString(912599), 0, _modelResults.ConfLevelStr & StringTable.GetString(912614), 0, _header)
                             ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, StringTable.GetString(906141), 0, StringTable.GetString(906158), 0, StringTable.GetString(906158), 0, _header)
-                            ReportPrinter.Invoke(StringTable.GetString(553675), 0, _modelResults.Model2.VLab(_modelResults.YPos), 0, _modelResults.Model2.VLab(_modelResults.YPos), 0, StringTable.GetString(568862), 0, StringTable.GetString(863793), 0, StringTable.GetString(863793), 0, _header)
+                            ReportPrinter.Invoke(StringTable.GetString(553675), 0, _modelResults.Mdl.VLab(_modelResults.YPos), 0, _modelResults.Mdl.VLab(_modelResults.YPos), 0, StringTable.GetString(568862), 0, StringTable.GetString(863793), 0, StringTable.GetString(863793), 0, _header)
                             ReportPrinter.ApplyFormatting(_header, 0, 0)
                         End If
                         _linesOnPage = _linesOnPage + 1
@@ -152,7 +152,7 @@ Partial Friend NotInheritable Class ReportBuilder24
                             ReportPrinter.ApplyFormatting(_header, 1, 0)
                             ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, StringTable.GetString(100909), 0, StringTable.GetString(841802), 0, _header)
                             ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, "", 0, StringTable.GetString(804509), 0, StringTable.GetString(906181), 0, _header)
-                            ReportPrinter.Invoke(StringTable.GetString(553675), 0, _modelResults.Model2.VLab(_modelResults.YPos), 0, _modelResults.Model2.VLab(_modelResults.YPos), 0, StringTable.GetString(57007), 0, StringTable.GetString(340974), 0, StringTable.GetString(906196), 0, _header)
+                            ReportPrinter.Invoke(StringTable.GetString(553675), 0, _modelResults.Mdl.VLab(_modelResults.YPos), 0, _modelResults.Mdl.VLab(_modelResults.YPos), 0, StringTable.GetString(57007), 0, StringTable.GetString(340974), 0, StringTable.GetString(906196), 0, _header)
                             ReportPrinter.ApplyFormatting(_header, 0, 0)
                         End If
                         _linesOnPage = _linesOnPage + 1

@@ -4,27 +4,27 @@ Partial Friend NotInheritable Class ReportBuilder5
 #Region " PopulatePanelText "
     Private Sub PopulatePanelText()
 
-        _baseOffset = RegressionSolver.GetBaseOffset(_model.Nax, _model.Model2.NoInt, _model.i, _model.Model2.XLab, _model.SkipChars)
+        _baseOffset = RegressionSolver.GetBaseOffset(_model.Nax, _model.Mdl.NoInt, _model.i, _model.Mdl.XLab, _model.SkipChars)
 
-        If _model.Robust.Active = 0 Then
+        If _model.Rob.Active = 0 Then
             _header.Ptt.Title = StringTable.GetString(1166267)
         Else
             _header.Ptt.Title = StringTable.GetString(1162827)
-            Select Case _model.Robust.RType
+            Select Case _model.Rob.RType
                 Case 0 : _header.Ptt.Title = _header.Ptt.Title & StringTable.GetString(1162894)
                 Case 1 : _header.Ptt.Title = _header.Ptt.Title & StringTable.GetString(1162929)
                 Case 2 : _header.Ptt.Title = _header.Ptt.Title & StringTable.GetString(1162968)
             End Select
             ' An RType other than 0, 1 or 2 adds no type text, but Robust.C is still appended.
-            _header.Ptt.Title = _header.Ptt.Title & _model.Robust.C & StringTable.GetString(36888)
+            _header.Ptt.Title = _header.Ptt.Title & _model.Rob.C & StringTable.GetString(36888)
         End If
 
         _header.Ptt.Line1a = StringTable.GetString(1080295)
-        _header.Ptt.Line1b = _model.Model2.VLab(_model.YPos)
+        _header.Ptt.Line1b = _model.Mdl.VLab(_model.YPos)
 
 0050:   If _model.FreqColumn > 0 Then
             _header.Ptt.Line2a = StringTable.GetString(809229)
-            _header.Ptt.Line2b = _model.Model2.VLab(_model.FreqPos)
+            _header.Ptt.Line2b = _model.Mdl.VLab(_model.FreqPos)
         Else
             ' Both frequency lines are cleared so that labels from an earlier run do not remain
             ' when no frequency column is set.
@@ -64,7 +64,7 @@ Partial Friend NotInheritable Class ReportBuilder5
         If _dataRows(256).ParagraphValues(0) <> 0 Then BuildLayout()
         If _dataRows(217).ParagraphValues(0) <> 0 Then BuildSecondaryReport()
         ' This report runs only for models that have an intercept.
-        If _dataRows(218).ParagraphValues(0) <> 0 And _model.Model2.NoInt = 0 Then BuildModelFitReport()
+        If _dataRows(218).ParagraphValues(0) <> 0 And _model.Mdl.NoInt = 0 Then BuildModelFitReport()
         If _dataRows(219).ParagraphValues(0) <> 0 Then BuildReportPage()
         If _dataRows(220).ParagraphValues(0) <> 0 Then BuildPrimaryReport()
         If _dataRows(225).ParagraphValues(0) <> 0 Then BuildReport()
@@ -95,7 +95,7 @@ Partial Friend NotInheritable Class ReportBuilder5
         End If
 
         ' Ruler count 5 is used only when robust fitting is active.
-        If _model.Robust.Active <> 0 Then
+        If _model.Rob.Active <> 0 Then
             If _dataRows(113).ParagraphValues(0) <> 0 Then
                 _rulerCount = 5
                 FillReportTable()

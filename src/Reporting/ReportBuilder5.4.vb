@@ -16,7 +16,7 @@ Namespace Reporting
                 ' For report 5 the size limit is applied to Nobs times WCut, not to Nobs alone. If
                 ' the limit is exceeded, the routine leaves before any section entry, heading or
                 ' section break is written.
-                If (_model.Nobs * _model.Robust.WCut > ReportSettings.MaxRows) Then Exit Sub
+                If (_model.Nobs * _model.Rob.WCut > ReportSettings.MaxRows) Then Exit Sub
             Else
                 If (_model.Nobs > ReportSettings.MaxRows) Then Exit Sub
             End If
@@ -76,7 +76,7 @@ Namespace Reporting
 
                 ' RowUsed maps the loop position to the row passed to ComputePrediction.
                 ' _currentRow holds the result for this row only.
-                _sectionCount2 = _model.Arrays.RowUsed(_alphaIndex)
+                _sectionCount2 = _model.A.RowUsed(_alphaIndex)
                 RegressionEngine2.ComputePrediction(_sectionCount2, _currentRow, _model)
 
                 ' ReDim clears every slot on each pass. A cell whose condition fails below is
@@ -115,7 +115,7 @@ Namespace Reporting
                                 ReportPrinter.ApplyFormatting(_header, 1, 0)
                                 ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, _model.ConfLevelStr & StringTable.GetString(912599), 0, _model.ConfLevelStr & StringTable.GetString(912614), 0, _header)
                                 ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(844446), 0, StringTable.GetString(906141), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, _header)
-                                ReportPrinter.Invoke(StringTable.GetString(553675), 0, _model.Model2.VLab(_model.YPos), 0, _model.Model2.VLab(_model.YPos), 0, StringTable.GetString(844446), 0, StringTable.GetString(797841), 0, StringTable.GetString(797841), 0, _header)
+                                ReportPrinter.Invoke(StringTable.GetString(553675), 0, _model.Mdl.VLab(_model.YPos), 0, _model.Mdl.VLab(_model.YPos), 0, StringTable.GetString(844446), 0, StringTable.GetString(797841), 0, StringTable.GetString(797841), 0, _header)
                                 ReportPrinter.ApplyFormatting(_header, 0, 0)
                             End If
 
@@ -156,7 +156,7 @@ Namespace Reporting
                                 ReportPrinter.ApplyFormatting(_header, 1, 0)
                                 ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, _model.ConfLevelStr & StringTable.GetString(29085), 0, _model.ConfLevelStr & StringTable.GetString(29085), 0, _header)
                                 ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(844446), 0, StringTable.GetString(906141), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _header)
-                                ReportPrinter.Invoke(StringTable.GetString(553675), 0, _model.Model2.VLab(_model.YPos), 0, _model.Model2.VLab(_model.YPos), 0, StringTable.GetString(844446), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, _header)
+                                ReportPrinter.Invoke(StringTable.GetString(553675), 0, _model.Mdl.VLab(_model.YPos), 0, _model.Mdl.VLab(_model.YPos), 0, StringTable.GetString(844446), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, _header)
                                 ReportPrinter.ApplyFormatting(_header, 0, 0)
                             End If
 
@@ -194,7 +194,7 @@ Namespace Reporting
                                 ReportPrinter.ApplyFormatting(_header, 1, 0)
                                 ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, StringTable.GetString(100909), 0, _header)
                                 ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(844446), 0, "", 0, StringTable.GetString(804509), 0, _header)
-                                ReportPrinter.Invoke(StringTable.GetString(553675), 0, _model.Model2.VLab(_model.YPos), 0, _model.Model2.VLab(_model.YPos), 0, StringTable.GetString(57007), 0, StringTable.GetString(340974), 0, _header)
+                                ReportPrinter.Invoke(StringTable.GetString(553675), 0, _model.Mdl.VLab(_model.YPos), 0, _model.Mdl.VLab(_model.YPos), 0, StringTable.GetString(57007), 0, StringTable.GetString(340974), 0, _header)
                                 ReportPrinter.ApplyFormatting(_header, 0, 0)
                             End If
 

@@ -66,18 +66,18 @@ Partial Friend NotInheritable Class ReportBuilder5
          ' ReDim clears every cell each row, so a column skipped below never shows the previous
          ' variable's value. Index 0 is unused.
          ReDim _rowValues(6)
-         _rowValues(1) = _model.Model2.XLab(_rowIndex)
-         _rowValues(2) = ValueFormatter.FormatValue(_model.Matrices.Sqr2(_rowIndex), _model.Fmt(2))
+         _rowValues(1) = _model.Mdl.XLab(_rowIndex)
+         _rowValues(2) = ValueFormatter.FormatValue(_model.Mat.Sqr2(_rowIndex), _model.Fmt(2))
          ' With a zero or negative total sum of squares, columns 3 and 4 stay Nothing and print
          ' blank, which avoids dividing by zero.
          If _model.SSTotal > 0.0 Then
            ' Shares of the total, e.g. IncSeqSS 12 over SSTotal 40 prints 0.3.
-           _rowValues(3) = ValueFormatter.FormatValue(_model.Matrices.IncSeqSS(_rowIndex) / _model.SSTotal, _model.Fmt(2))
-           _rowValues(4) = ValueFormatter.FormatValue(_model.Matrices.LastSS(_rowIndex) / _model.SSTotal, _model.Fmt(2))
+           _rowValues(3) = ValueFormatter.FormatValue(_model.Mat.IncSeqSS(_rowIndex) / _model.SSTotal, _model.Fmt(2))
+           _rowValues(4) = ValueFormatter.FormatValue(_model.Mat.LastSS(_rowIndex) / _model.SSTotal, _model.Fmt(2))
         End If
-        _rowValues(5) = ValueFormatter.FormatValue(_model.Matrices.Smpr2(_rowIndex), _model.Fmt(2))
+        _rowValues(5) = ValueFormatter.FormatValue(_model.Mat.Smpr2(_rowIndex), _model.Fmt(2))
         ' The partial correlation is squared, so its sign is lost, e.g. -0.6 prints 0.36.
-        _rowValues(6) = ValueFormatter.FormatValue(Math.Pow(_model.Matrices.PartialCorr(_rowIndex), 2), _model.Fmt(2))
+        _rowValues(6) = ValueFormatter.FormatValue(Math.Pow(_model.Mat.PartialCorr(_rowIndex), 2), _model.Fmt(2))
         ReportPrinter.WriteCellRow(6, _model.SkipChars, _rowValues, _sectionNumber, _header)
 
          ' Ending a page resets _linesOnPage to 0, so the next row reprints the headings. The last
@@ -149,13 +149,13 @@ Partial Friend NotInheritable Class ReportBuilder5
             _linesOnPage = _linesOnPage + 1
             ' ReDim clears every cell each row. Index 0 is unused, and columns 1 to 6 are written.
             ReDim _rowValues(6)
-            _rowValues(1) = _model.Model2.XLab(_rowIndex)
+            _rowValues(1) = _model.Mdl.XLab(_rowIndex)
             ' Sqr2 is scaled by SSTotal to a sum of squares, e.g. 0.25 times 40 gives 10.
-            _rowValues(2) = ValueFormatter.FormatValue(_model.Matrices.Sqr2(_rowIndex) * _model.SSTotal, _model.Fmt(6))
-            _rowValues(3) = ValueFormatter.FormatValue(_model.Matrices.IncSeqSS(_rowIndex), _model.Fmt(6))
-            _rowValues(4) = ValueFormatter.FormatValue(_model.Matrices.LastSS(_rowIndex), _model.Fmt(6))
-           _rowValues(5) = ValueFormatter.FormatValue(_model.Matrices.SimpleCorr(_rowIndex), _model.Fmt(2))
-           _rowValues(6) = ValueFormatter.FormatValue(_model.Matrices.PartialCorr(_rowIndex), _model.Fmt(2))
+            _rowValues(2) = ValueFormatter.FormatValue(_model.Mat.Sqr2(_rowIndex) * _model.SSTotal, _model.Fmt(6))
+            _rowValues(3) = ValueFormatter.FormatValue(_model.Mat.IncSeqSS(_rowIndex), _model.Fmt(6))
+            _rowValues(4) = ValueFormatter.FormatValue(_model.Mat.LastSS(_rowIndex), _model.Fmt(6))
+           _rowValues(5) = ValueFormatter.FormatValue(_model.Mat.SimpleCorr(_rowIndex), _model.Fmt(2))
+           _rowValues(6) = ValueFormatter.FormatValue(_model.Mat.PartialCorr(_rowIndex), _model.Fmt(2))
            ReportPrinter.WriteCellRow(6, _model.SkipChars, _rowValues, _sectionNumber, _header)
 
            ' Ending a page resets _linesOnPage to 0, so the next row reprints the headings. The

@@ -10,11 +10,11 @@ Partial Friend NotInheritable Class ReportBuilder6
 	Private Sub BuildTitle()
 
 		_header.Ptt.Title = _labels2(1)
-		If _regressionModel.Robust.Active = 0 Then
+		If _regressionModel.Rob.Active = 0 Then
 			_header.Ptt.Title = StringTable.GetString(862299)
 		Else
 			_header.Ptt.Title = StringTable.GetString(1162827)
-			Select Case _regressionModel.Robust.RType
+			Select Case _regressionModel.Rob.RType
 				Case 0
 					_header.Ptt.Title = _header.Ptt.Title & StringTable.GetString(1162894)
 				Case 1
@@ -22,15 +22,15 @@ Partial Friend NotInheritable Class ReportBuilder6
 				Case 2
 					_header.Ptt.Title = _header.Ptt.Title & StringTable.GetString(1162968)
 			End Select
-			_header.Ptt.Title = _header.Ptt.Title & CStr(_regressionModel.Robust.C) & StringTable.GetString(36888)
+			_header.Ptt.Title = _header.Ptt.Title & CStr(_regressionModel.Rob.C) & StringTable.GetString(36888)
 		End If
 
 		_header.Ptt.Line1a = StringTable.GetString(812119)
-		_header.Ptt.Line1b = _regressionModel.Model2.VLab(_regressionModel.YPos)
+		_header.Ptt.Line1b = _regressionModel.Mdl.VLab(_regressionModel.YPos)
 
 		If _regressionModel.FreqColumn > 0 Then
 			_header.Ptt.Line2a = StringTable.GetString(809229)
-			_header.Ptt.Line2b = _regressionModel.Model2.VLab(_regressionModel.FreqPos)
+			_header.Ptt.Line2b = _regressionModel.Mdl.VLab(_regressionModel.FreqPos)
 		Else
 			_header.Ptt.Line2a = ""
 			_header.Ptt.Line2b = ""
@@ -67,7 +67,7 @@ Partial Friend NotInheritable Class ReportBuilder6
 
 		If _dataBlocks(215).Values(0) <> 0 Then BuildConfidenceSection()
 
-		If _regressionModel.Robust.Active <> 0 Then
+		If _regressionModel.Rob.Active <> 0 Then
 			If _dataBlocks(116).Values(0) <> 0 Then WriteBetaTable()
 			If _dataBlocks(119).Values(0) <> 0 Then WriteMaxChangeTable()
 		End If
@@ -98,7 +98,7 @@ Partial Friend NotInheritable Class ReportBuilder6
 		End If
 
 		' Fit statistics are written only for models with an intercept.
-		If _dataBlocks(218).Values(0) <> 0 And _regressionModel.Model2.NoInt = 0 Then BuildFitStatistics()
+		If _dataBlocks(218).Values(0) <> 0 And _regressionModel.Mdl.NoInt = 0 Then BuildFitStatistics()
 
 		If _dataBlocks(219).Values(0) <> 0 Then
 			WriteSumOfSquaresTable()
@@ -140,7 +140,7 @@ Partial Friend NotInheritable Class ReportBuilder6
 
 		' _sampleSize picks the GenerateReport variant. Variant 5 exists only for robust fits, and
 		' 1 to 4 follow blocks 221 to 224.
-		If _regressionModel.Robust.Active <> 0 Then
+		If _regressionModel.Rob.Active <> 0 Then
 			If _dataBlocks(113).Values(0) <> 0 Then
 				_sampleSize = 5
 				GenerateReport()

@@ -17,7 +17,7 @@ Friend NotInheritable Partial Class ReportBuilder6
         ' any section entry or header. For case 5 the bound is Nobs scaled by WCut, e.g. 1000 *
         ' 0.05 = 50; other cases compare Nobs itself.
         If _sampleSize = 5 Then
-            If _regressionModel.Nobs * _regressionModel.Robust.WCut > ReportSettings.MaxRows Then
+            If _regressionModel.Nobs * _regressionModel.Rob.WCut > ReportSettings.MaxRows Then
                 Exit Sub
             End If
         Else
@@ -62,7 +62,7 @@ Friend NotInheritable Partial Class ReportBuilder6
 
             ' The printed case number is the absolute value of this entry, so a negative entry
             ' prints as positive.
-            _responseCount = _regressionModel.Arrays.RowUsed(_outlierCount)
+            _responseCount = _regressionModel.A.RowUsed(_outlierCount)
             RegressionEngine2.ComputePrediction(_responseCount, _currentObservation, _regressionModel)
 
             ' ReDim without Preserve resets every element each row, so a column skipped by a guard
@@ -145,7 +145,7 @@ Friend NotInheritable Partial Class ReportBuilder6
                     End If
                 Case 5 ' Weighted Residual
                     ' Case 5 ignores AllRows; only rows with Probability at or below WCut print.
-                    If _currentObservation.Probability <= _regressionModel.Robust.WCut Then
+                    If _currentObservation.Probability <= _regressionModel.Rob.WCut Then
                         If _linesOnPage = 0 Then
                             RegressionEngine2.BuildReportHeader(1, _sampleSize, _header, _rulers, _labels2, _regressionModel)
                         End If
