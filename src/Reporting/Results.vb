@@ -16,6 +16,8 @@ Partial Friend NotInheritable Class Results
         Dim GSDesign As Integer
         Dim GSDirection As Integer
         Dim GSPlotType As Integer
+        ''' <summary>Whether overlapping efficacy and futility bounds are kept as solved.</summary>
+        Dim KeepOverlapped As Integer
         Dim LineUpDown() As Integer
         Dim OrigLabel() As String
 

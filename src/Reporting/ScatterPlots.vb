@@ -378,34 +378,6 @@ Partial Module ScatterPlots
         Dim SumYY As Double
     End Structure
 
-    <Serializable()> Structure GSParmsType : Implements ICloneable
-        Dim ActiveLabel() As String
-        Dim CrossedEfficacy As Integer
-        Dim CrossedFutility As Integer
-        Dim GSDesign As Double
-        Dim GSDirection As Double
-        Dim GSPlotType As Integer
-        Dim LineUpDown() As Integer
-        Dim OrigLabel() As String
-
-        Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim cloned As GSParmsType = Me
-            If ActiveLabel IsNot Nothing Then cloned.ActiveLabel = CType(ActiveLabel.Clone, String())
-            If LineUpDown IsNot Nothing Then cloned.LineUpDown = CType(LineUpDown.Clone, Integer())
-            If OrigLabel IsNot Nothing Then cloned.OrigLabel = CType(OrigLabel.Clone, String())
-            Return cloned
-        End Function
-
-        ''' <summary>Ten empty look labels and line directions, nothing crossed.</summary>
-        Friend Sub Initialize()
-            ReDim ActiveLabel(9)
-            ReDim OrigLabel(9)
-            ReDim LineUpDown(9)
-            CrossedEfficacy = 0
-            CrossedFutility = 0
-        End Sub
-    End Structure
-
     <Serializable()> Structure LabelSubstitutesType : Implements ICloneable
         Dim D As String
         Dim Distribution As Double
@@ -1476,7 +1448,7 @@ Partial Module ScatterPlots
     End Structure
 
     <Serializable()> Structure SpInParmsType : Implements ICloneable
-        Dim Agr As Double
+        Dim Agr As BlandAltman.AgreementType
         Dim Alpha As Double
         Dim CF As FitModels.CFitType
         Dim CG() As FitModels.CFGroupType
@@ -1495,7 +1467,7 @@ Partial Module ScatterPlots
         Dim Grp1Name() As String
         Dim Grp2Name() As String
         Dim GS() As Double
-        Dim GSParms As GSParmsType
+        Dim GSParms As Results.GSPlotParms
         Dim IndPlots As Integer
         Dim Info As Double
         Dim Labels As LabelSubstitutesType
@@ -1531,7 +1503,7 @@ Partial Module ScatterPlots
             If Grp1Name IsNot Nothing Then cloned.Grp1Name = CType(Grp1Name.Clone, String())
             If Grp2Name IsNot Nothing Then cloned.Grp2Name = CType(Grp2Name.Clone, String())
             If GS IsNot Nothing Then cloned.GS = CType(GS.Clone, Double())
-            cloned.GSParms = CType(GSParms.Clone, GSParmsType)
+            cloned.GSParms = CType(GSParms.Clone, Results.GSPlotParms)
             cloned.Labels = CType(Labels.Clone, LabelSubstitutesType)
             Return cloned
         End Function
