@@ -783,7 +783,7 @@ Partial Module ScatterPlots
         Dim Label As String
         Dim NumDataPoints As Integer
         Dim XMinMax As CategoryModels.MinMaxType
-        Dim XYData() As Double
+        Dim XYData() As LinePlotPointType
         Dim YMinMax As CategoryModels.MinMaxType
     End Structure
 
@@ -792,7 +792,13 @@ Partial Module ScatterPlots
         Dim NumGroups As Integer
     End Structure
 
+    ''' <summary>One point of a line plot: censor 1 marks a censored time drawn as a tick.</summary>
     <Serializable()> Structure LinePlotPointType
+        Dim X As Double
+        Dim Y As Double
+        Dim Lower As Double
+        Dim Upper As Double
+        Dim Censor As Integer
     End Structure
 
     <Serializable()> Structure LineStructure : Implements ICloneable
@@ -1309,7 +1315,7 @@ Partial Module ScatterPlots
         Dim MeanLineRadius As Double
         Dim MeanLines As ActiveLineStructure
         Dim MeanSymbolRadius As Double
-        Dim MeanSymbols As Double
+        Dim MeanSymbols As SymbolGroupsStructure
         Dim Meta As MetaType
         Dim MFName As String
         Dim NumExtraLines As Double
@@ -1346,7 +1352,7 @@ Partial Module ScatterPlots
         Dim ShowReferenceCircleLabels As Integer
         Dim ShowReferenceCircleMajorTickmarks As Integer
         Dim ShowReferenceCircleMinorTickmarks As Integer
-        Dim Symbols() As SymType
+        Dim Symbols As SymbolGroupsStructure
 
         ''' <summary>
         ''' Starting values for a rose plot: four axes, the legend, titles, plot data and layout reset,
@@ -1367,7 +1373,8 @@ Partial Module ScatterPlots
             ReDim ExtraLines(0) : ReDim ExtraLineAddEnds(0) : NumExtraLines = 0
             ReDim GridLine1(1) : ReDim GridLine2(1)
             ReDim Order(0) : NumOrder = 0
-            ReDim Symbols(0)
+            Symbols.Defaults(0, FENBEFEN.Enums._ObjectNumType.Group, FENBEFEN.Enums._ObjectFormatSource.Group, 0, System.Drawing.Color.Black, 100, 0, 140, 80)
+            MeanSymbols.Defaults(0, FENBEFEN.Enums._ObjectNumType.Group, FENBEFEN.Enums._ObjectFormatSource.Group, 0, System.Drawing.Color.Red, 100, 0, 140, 80)
             Legend.Reset()
             Labs.Reset()
             PD.Reset()
@@ -1492,6 +1499,7 @@ Partial Module ScatterPlots
         Dim ShowNoInt As Double
         Dim ShowRadiusPct As Integer
         Dim VariableLabels As Integer
+        Dim XErrorInputType As FENBEFEN.Enums._UserErrorInputType
         Dim XGridValues As String
         Dim YErrorInputType As FENBEFEN.Enums._UserErrorInputType
         Dim ZType As Integer
@@ -1525,6 +1533,7 @@ Partial Module ScatterPlots
         Dim Group() As SymbolStructure
         Dim NumRefs As Integer
         Dim Ref() As SymbolRefType
+        Dim ShowSymbols As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
             Dim cloned As SymbolGroupsStructure = Me
@@ -1587,6 +1596,8 @@ Partial Module ScatterPlots
         Dim PcntSize As Integer
         Dim Radius As Double
         Dim Shape As SymbolShapeType
+        ''' <summary>The group name shown beside the symbol in the legend.</summary>
+        Dim Text As String
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
             Dim cloned As SymbolStructure = Me

@@ -545,9 +545,12 @@ Partial Friend NotInheritable Class SectionVariable
         Dim Beta As Double
         Dim BetaName As String
         Dim Discrete As Integer
+        Dim FixedBound As Double
         Dim Group As Integer
         Dim LowerBound As Double
         Dim Name As String
+        Dim NameComp As String
+        Dim NameType As String
         Dim StartValue As Double
         Dim Type As Integer
         Dim UpperBound As Double
@@ -583,6 +586,7 @@ Partial Friend NotInheritable Class SectionVariable
     ''' </summary>
     <Serializable()> Public Structure P2IntervalType
         Dim Lower As Double
+        Dim SE As Double
         Dim Upper As Double
         Dim Value As Double
     End Structure
@@ -591,6 +595,9 @@ Partial Friend NotInheritable Class SectionVariable
     ''' State of the exact score interval search for two proportions.
     ''' </summary>
     <Serializable()> Public Structure P2ScoreType
+        ''' <summary>Whether the search runs, the largest total count it runs for, and the
+        ''' factor its step shrinks by.</summary>
+        Dim Active As Integer
         Dim Alpha As Double
         Dim CI As P2IntervalType
         Dim Delta As Double
@@ -601,6 +608,7 @@ Partial Friend NotInheritable Class SectionVariable
         Dim LPi2 As Double
         Dim LQi1 As Double
         Dim LQi2 As Double
+        Dim MaxN As Double
         Dim NFlag As Integer
         Dim NumBins As Integer
         Dim NumSteps As Integer
@@ -610,6 +618,7 @@ Partial Friend NotInheritable Class SectionVariable
         Dim Pi1 As Double
         Dim Pi2 As Double
         Dim Ratio As Double
+        Dim Reduct As Double
         Dim RSum As Double
         Dim T As P2TableType
         Dim TType As Integer
@@ -627,6 +636,14 @@ Partial Friend NotInheritable Class SectionVariable
         Dim c46ccc2adfc37dcd2357be0bb28bbed86 As Double
         Dim c5d26343922600d3355d48ce8cf5cf2a7 As Double
         Dim ca778a422b3c32f4e289ee1d3020f60f4 As Integer
+        Dim Alpha As Double
+        Dim Mean As Double
+        Dim StdError As Double
+        Dim Value As Double
+        Dim S1 As Double
+        Dim T1 As Double
+        Dim P1 As Double
+        Dim P2 As Double
     End Structure
 
     ''' <summary>
@@ -819,6 +836,7 @@ Partial Friend NotInheritable Class SectionVariable
         Dim LCol As Integer
         Dim Name As String
         Dim NCols As Integer
+        Dim NumSVC As Integer
     End Structure
 
     ''' <summary>
