@@ -129,7 +129,6 @@ Partial Module Analysis3
         Dim SBlock As Integer
         Dim ScatterPlotNames() As String
         Dim ScatterPlotNo As Integer
-        Dim ScratchFile As FileListReader
         Dim SearchTol As Double
         Dim Sect() As MxM_PermType
         Dim SectList() As ReportTypes.SectionListType
@@ -175,6 +174,13 @@ Partial Module Analysis3
         Dim Ys() As Double
         Dim ZeroVar As Integer
         Dim ZeroVarCol As Integer
+
+        ''' <summary>The subjects' scratch file, which the likelihood reads under this name.</summary>
+        ReadOnly Property ScratchFile As FileListReader
+            Get
+                Return MxM_tParm
+            End Get
+        End Property
     End Structure
 
     <Serializable()> Structure MxM_BetListType

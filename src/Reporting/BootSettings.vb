@@ -300,6 +300,7 @@ Partial Module BootSettings
         Public DfBetasFlag As Integer
         Public DFe As Double
         Public DW As DurbinWatsonType
+        Public Err As String
         Public ErrorSpec As Integer
         Public FFProb As Double
         Public Fmt() As String
@@ -330,6 +331,7 @@ Partial Module BootSettings
         Public MC As Integer
         Public MCY As Integer
         Public Mdl As CategoryModels.MdlModelType
+        Public ModelText As String
         Public MSE As Double
         Public MSError As Double
         Public MSModel As Double
@@ -360,6 +362,7 @@ Partial Module BootSettings
         Public PartialRSquare As Double
         Public PD() As FENBEFEN.GeoSSDetType
         Public PictureSizeFlag As Integer
+        Public Precision As Double
         Public Press As Double
         Public PressAbs As Double
         Public PressR2 As Double
@@ -381,6 +384,7 @@ Partial Module BootSettings
         Public SST As Double
         Public SSTotal As Double
         Public SSType As Integer
+        Public StartStrat As Integer
         Public SumAbsResid As Double
         Public SumWeights As Double
         Public SWilk As Double

@@ -12,6 +12,7 @@ Partial Module Boundaries
         Dim CenteringFlag As Integer
         Dim CorrMatFlag As Integer
         Dim CurrentIteration As Integer
+        Dim FactorCriterion As Double
         Dim FactorMethod As Integer
         Dim FactorSelection As Integer
         Dim FinishRow As Integer

@@ -110,9 +110,14 @@ Partial Module ChartModels
         Dim FirstAlternative As Integer
         Dim FirstCount As Integer
         Dim FirstGroupType As Integer
+        Dim FirstValue As Double
+        Dim FirstValueB As Double
         Dim GroupCount As Integer
         Dim GroupCounts() As Integer
+        Dim GroupCountsB() As Integer
         Dim GroupNames() As String
+        Dim GroupStatistics() As Double
+        Dim GroupStatisticsB() As Double
         Dim GroupVariable As String
         Dim Kind As Integer
         Dim LongestRun As Integer
@@ -148,15 +153,22 @@ Partial Module ChartModels
         Dim SecondCount As Integer
         Dim SecondGroupType As Integer
         Dim SecondSuffix As String
+        Dim SecondValue As Double
+        Dim SecondValueB As Double
         Dim Sequence() As Integer
         Dim SignCount As Integer
         Dim Signs() As Integer
         Dim Statistic As Double
         Dim SubType As Integer
         Dim Suffix As String
+        Dim TestStatistic As Double
+        Dim TestStatisticB As Double
+        Dim ThirdValue As Double
+        Dim ThirdValueB As Double
         Dim TieCount As Integer
         Dim TieOption As Integer
         Dim TotalCount As Integer
+        Dim TotalCountB As Integer
         Dim TotalRows As Integer
         Dim UpDownCount As Integer
         Dim UpDownExpectedRuns As Double
@@ -172,6 +184,13 @@ Partial Module ChartModels
         Dim UserValue As Double
         Dim Values() As Double
         Dim VariableLabel As String
+
+        ''' <summary>The group names, as the detail table reads them.</summary>
+        ReadOnly Property GroupLabels As String()
+            Get
+                Return GroupNames
+            End Get
+        End Property
     End Structure
 
     ''' <summary>

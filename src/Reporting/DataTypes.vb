@@ -26,6 +26,8 @@ Partial Module DataTypes
         Public powertrans As Integer
         Public Row As Integer
         Public Value As Object
+        ''' <summary>Role of the variable in a two-stage model: 1 response, 2 intercept, 3 exogenous, 4 endogenous, 5 instrument.</summary>
+        Public VarId As Integer
         Public VarNo As Integer
 
         Public Function Clone() As Object Implements ICloneable.Clone

@@ -42,6 +42,10 @@ Partial Module DensityPlotTypes
         Sub Initialize(ByVal numGroups As Integer)
             ReDim Groups(numGroups)
         End Sub
+
+        Sub InitializeGroups(ByVal numGroups As Integer)
+            Initialize(numGroups)
+        End Sub
     End Structure
 
 End Module

@@ -65,14 +65,18 @@ Partial Module Factors
     ''' </summary>
     <Serializable()> Public Structure ClassItemType : Implements ICloneable
         Public Base As String
+        Public BaseId As Integer
         Public C_Type As Integer
+        Public Cat() As String
         Public Cust1() As Double
         Public Cust2() As Double
         Public NCust1 As Integer
         Public NCust2 As Integer
+        Public NumCat As Integer
 
         Public Function Clone() As Object Implements ICloneable.Clone
             Dim copy As ClassItemType = Me
+            If Cat IsNot Nothing Then copy.Cat = CType(Cat.Clone(), String())
             If Cust1 IsNot Nothing Then copy.Cust1 = CType(Cust1.Clone(), Double())
             If Cust2 IsNot Nothing Then copy.Cust2 = CType(Cust2.Clone(), Double())
             Return copy

@@ -167,6 +167,7 @@ Partial Module ReportModel
             Dim Count As Integer
             Dim Index As Integer
             Dim Name As String
+            Dim Values() As Double
         End Structure
 
         ''' <summary>

@@ -172,7 +172,6 @@ Partial Module ReportTypes
         Public ParentCopy As String
         Public ParentField As Integer
         Public PlotIndex As Integer
-        Public PlotST As Integer
         Public PlotSubType As Integer
         Public Position As Integer
         Public PosX As Integer
@@ -197,9 +196,7 @@ Partial Module ReportTypes
         Public Setting3 As Integer
         Public ShowAlpha As Integer
         Public ShowNoInt As Integer
-        Public ShowRadius As Integer
         Public ShowRadiusPct As Integer
-        Public ShowRadPct As Integer
         Public Size As Integer
         Public SortOffset As Integer
         Public SortOrder As Integer
@@ -475,6 +472,44 @@ Partial Module ReportTypes
         Public ReadOnly Property VRow As Object()
             Get
                 Return Values
+            End Get
+        End Property
+
+        ' A plot control's sub type, symbol size, alpha and no-intercept settings, read under
+        ' other names by some reports.
+        Public ReadOnly Property PlotType As Integer
+            Get
+                Return PlotSubType
+            End Get
+        End Property
+        Public ReadOnly Property PlotST As Integer
+            Get
+                Return PlotSubType
+            End Get
+        End Property
+        Public ReadOnly Property PlotShowSampleSize As Integer
+            Get
+                Return ShowRadiusPct
+            End Get
+        End Property
+        Public ReadOnly Property ShowRadius As Integer
+            Get
+                Return ShowRadiusPct
+            End Get
+        End Property
+        Public ReadOnly Property ShowRadPct As Integer
+            Get
+                Return ShowRadiusPct
+            End Get
+        End Property
+        Public ReadOnly Property PlotShowAlpha As Integer
+            Get
+                Return ShowAlpha
+            End Get
+        End Property
+        Public ReadOnly Property PlotShowNoIntercept As Integer
+            Get
+                Return ShowNoInt
             End Get
         End Property
     End Structure

@@ -170,6 +170,7 @@ Partial Module ScatterPlots
     End Structure
 
     <Serializable()> Structure ErrorBoundsType
+        Dim N As Integer
         Dim UserDelta As Double
         Dim UserLowerBound As Double
         Dim UserUpperBound As Double
@@ -379,6 +380,7 @@ Partial Module ScatterPlots
     End Structure
 
     <Serializable()> Structure LabelSubstitutesType : Implements ICloneable
+        Dim C As String
         Dim D As String
         Dim Distribution As Double
         Dim G As String
@@ -394,6 +396,7 @@ Partial Module ScatterPlots
         Dim XVarDataType As Integer
         Dim Y As String
         Dim YVar As String
+        Dim YErr As String
         Dim YVarDataType As Integer
         Dim Z As String
         Dim ZVar As String
@@ -407,6 +410,7 @@ Partial Module ScatterPlots
         Friend Sub Initialize()
             D = "" : Distribution = "" : G = "" : GV = "" : M = "" : Model = "" : S = ""
             T = "" : T1 = "" : T2 = "" : X = "" : XVar = "" : Y = "" : YVar = "" : Z = "" : ZVar = ""
+            C = "" : YErr = ""
             XVarDataType = 0
             YVarDataType = 0
         End Sub
@@ -1075,6 +1079,7 @@ Partial Module ScatterPlots
     End Structure
 
     <Serializable()> Structure PlotArrayType : Implements ICloneable
+        Dim ErrX As ErrorBoundsType
         Dim ErrY As ErrorBoundsType
         Dim F As Double
         Dim Group As Integer
