@@ -223,6 +223,17 @@ Partial Public Module Enums
     End Enum
 
     ''' <summary>
+    ''' Shape of a pie slice marker, on the codes of plot symbols (-999 text, 0 circle, 7 star); 8 a
+    ''' small pie.
+    ''' </summary>
+    Public Enum _GeomType
+        CenterText = -999
+        Circle = 0
+        Star = 7
+        Pie = 8
+    End Enum
+
+    ''' <summary>
     ''' How a chart window was opened. The procedure panel stores 1 when it opens one.
     ''' </summary>
     Public Enum _GraphicsInitType
@@ -295,6 +306,13 @@ Partial Public Module Enums
     End Enum
 
     ''' <summary>
+    ''' Direction in which pie slices follow each other: Negative (the unset 0) clockwise.
+    ''' </summary>
+    Public Enum _NegPosType
+        Negative = 0
+    End Enum
+
+    ''' <summary>
     ''' Where a plot object takes its format from. A box plot with more than one factor passes 2
     ''' (Group), with one factor 0 (SingleBase).
     ''' </summary>
@@ -307,6 +325,15 @@ Partial Public Module Enums
     Public Enum _ObjectNumType
         One = 0
         Group = 1
+    End Enum
+
+    ''' <summary>
+    ''' Orientation of a chart as PD.Orientation stores it: 0 groups along the horizontal axis, 1
+    ''' along the vertical axis.
+    ''' </summary>
+    Public Enum _OrientationType
+        NS = 0
+        EW = 1
     End Enum
 
     ''' <summary>

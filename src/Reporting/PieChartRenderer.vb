@@ -2134,7 +2134,7 @@ Module PieChartRenderer
 
                     Select Case .LineDirection
 
-                        Case Enums._ExtraLineDirectionType.Vertical
+                        Case Enums._LineDirection.Vertical
 
                             'Transform line endpts into plot-frame pixels
                             x = AxisUtil.AxisScale(sAxis.Ref.Minimum, sAxis.Scale, sAxis.LogBaseId)
@@ -2162,14 +2162,14 @@ Module PieChartRenderer
                                 If AxisUtil.CheckBounds(a1, Meta.AxisLoc(3), Meta.AxisLoc(2)) Then
                                     If AxisUtil.CheckBounds(a2, Meta.AxisLoc(3), Meta.AxisLoc(2)) Then
                                         If AxisUtil.CheckBounds(ax, Meta.AxisLoc(0), Meta.AxisLoc(1)) Then
-                                            AxisDrawer.PlotLine(Enums._LineType.Vertical, ax, a1, ax, a2, .Line, Graph)
+                                            AxisDrawer.PlotLine(Enums._LineDirection.Vertical, ax, a1, ax, a2, .Line, Graph)
                                         End If
                                     End If
                                 End If
 
                             End If
 
-                        Case Enums._ExtraLineDirectionType.Horizontal
+                        Case Enums._LineDirection.Horizontal
 
                             ValY = AxisUtil.AxisScale(.Value, sAxis.Scale, sAxis.LogBaseId)
 
@@ -2191,7 +2191,7 @@ Module PieChartRenderer
                                 If AxisUtil.CheckBounds(y3, Meta.AxisLoc(3), Meta.AxisLoc(2)) Then
                                     If AxisUtil.CheckBounds(x3, Meta.AxisLoc(0), Meta.AxisLoc(1)) Then
                                         If AxisUtil.CheckBounds(x4, Meta.AxisLoc(0), Meta.AxisLoc(1)) Then
-                                            AxisDrawer.PlotLine(Enums._LineType.Horizontal, x3, y3, x4, y3, .Line, Graph)
+                                            AxisDrawer.PlotLine(Enums._LineDirection.Horizontal, x3, y3, x4, y3, .Line, Graph)
                                         End If
                                     End If
                                 End If
