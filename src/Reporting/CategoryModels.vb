@@ -278,43 +278,6 @@ Partial Module CategoryModels
         Dim ce00ee8455c140746115b80825a0023ac As Double
     End Structure
 
-    <Serializable()> Structure InputRecordType
-        Dim Count1 As Double
-        Dim Count11 As Double
-        Dim Count12 As Double
-        Dim Count2 As Double
-        Dim Count21 As Double
-        Dim Count22 As Double
-        Dim EffectiveAlpha As Double
-        Dim GrandTotal As Double
-        Dim Kappa As Double
-        Dim LowerCount As Integer
-        Dim MaxN As Double
-        Dim N11 As Double
-        Dim N12 As Double
-        Dim N21 As Double
-        Dim N22 As Double
-        Dim nn As Double
-        Dim NumDiff As Integer
-        Dim Other1 As Double
-        Dim Other2 As Double
-        Dim p1hatcc As Double
-        Dim p1hatex As Double
-        Dim p1hatnc As Double
-        Dim p1hatno As Double
-        Dim Psi As Integer
-        Dim Row1Total As Double
-        Dim Row2Total As Double
-        Dim Total As Double
-        Dim Total1 As Double
-        Dim Total2 As Double
-        Dim UpperCount As Integer
-        Dim vSampleFreq1 As Double
-        Dim vSampleFreq2 As Double
-        Dim vSampleProp1 As Double
-        Dim vSampleProp2 As Double
-    End Structure
-
     <Serializable()> Structure IntervalOptionType
         Dim Active As Integer
         Dim CI As ConfidenceLimits.ConLimType
@@ -1106,7 +1069,7 @@ Partial Module CategoryModels
         Dim HypothesisLabel As String
         Dim IAdj As Integer
         Dim InputDelta As Integer
-        Dim InputRecord As InputRecordType
+        Dim InputRecord As SectionVariable.P2TableType
         Dim IntRateDiff As IntervalOptionType
         Dim Iterations As Integer
         Dim Kappa As Double

@@ -626,7 +626,8 @@ Partial Friend NotInheritable Class SectionVariable
 
     ''' <summary>
     ''' The 2x2 table of the score search: the counts and margins, and a flag that is 0 until the
-    ''' margins are filled in.
+    ''' margins are filled in. The two-proportion procedures read their input into it
+    ''' (ReportOptions.InputRecord) and hand it to the search whole.
     ''' </summary>
     <Serializable()> Public Structure P2TableType
         Dim c0050e7f8ef4a3a4556266d31d0cb6ad7 As Double
@@ -644,6 +645,30 @@ Partial Friend NotInheritable Class SectionVariable
         Dim T1 As Double
         Dim P1 As Double
         Dim P2 As Double
+        Dim Count11 As Double
+        Dim Count12 As Double
+        Dim Count21 As Double
+        Dim Count22 As Double
+        Dim EffectiveAlpha As Double
+        Dim GrandTotal As Double
+        Dim Kappa As Double
+        Dim LowerCount As Integer
+        Dim MaxN As Double
+        Dim N11 As Double
+        Dim N12 As Double
+        Dim N21 As Double
+        Dim N22 As Double
+        Dim nn As Double
+        Dim NumDiff As Integer
+        Dim Psi As Integer
+        Dim Row1Total As Double
+        Dim Row2Total As Double
+        Dim Total As Double
+        Dim UpperCount As Integer
+        Dim vSampleFreq1 As Double
+        Dim vSampleFreq2 As Double
+        Dim vSampleProp1 As Double
+        Dim vSampleProp2 As Double
     End Structure
 
     ''' <summary>
