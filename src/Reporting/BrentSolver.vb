@@ -94,5 +94,66 @@ Module BrentSolver
         Return Math.Exp((lo + hi) / 2)
     End Function
 
+    ''' <summary>Rounds each cell of a table to the whole count it stands for.</summary>
+    Sub Normalize(ByRef table As ReportTypes.ModelSpec)
+        table.CellA = Math.Round(table.CellA)
+        table.CellB = Math.Round(table.CellB)
+        table.CellC = Math.Round(table.CellC)
+        table.CellD = Math.Round(table.CellD)
+    End Sub
+
+    ''' <summary>
+    ''' The function a root is sought for, by its code. 12: a limit of a difference of two
+    ''' proportions at critical value |x| less a bound; parameters(1 to 4) are the cells,
+    ''' parameters(5) the bound, parameters(6) 1 for the lower limit and 0 for the upper,
+    ''' parameters(7) the method of ErrorMetrics.ComputeBounds. Another code has no function (NaN).
+    ''' </summary>
+    Private Function RootFunction(ByVal code As Integer, ByVal x As Double, ByVal parameters() As Double) As Double
+        Select Case code
+            Case 12
+                Dim limits As ConfidenceLimits.ConLimType
+                ErrorMetrics.ComputeBounds(CInt(parameters(7)), parameters(1), parameters(2), parameters(3), parameters(4), x, limits)
+                If limits.Value = -1.7E+308 Then Return Double.NaN
+                Return If(parameters(6) = 1, limits.Lower, limits.Upper) - parameters(5)
+        End Select
+        Return Double.NaN
+    End Function
+
+    ''' <summary>
+    ''' Steps from lo towards hi by stepSize (at most maxIterations steps) until the function of
+    ''' code changes sign: low and high are the ends of that step; both are hi when it never does.
+    ''' </summary>
+    Sub BracketRoot(ByVal code As Integer, ByVal lo As Double, ByVal hi As Double, ByVal stepSize As Double, ByRef low As Double, ByRef high As Double, ByRef parameters() As Double, ByVal maxIterations As Integer)
+        low = hi : high = hi
+        If stepSize <= 0 Then Return
+        Dim x As Double = lo, fx As Double = RootFunction(code, lo, parameters)
+        For i As Integer = 1 To maxIterations
+            Dim nextX As Double = Math.Min(x + stepSize, hi)
+            Dim fNext As Double = RootFunction(code, nextX, parameters)
+            If fx = 0 OrElse (Not Double.IsNaN(fx) AndAlso Not Double.IsNaN(fNext) AndAlso Math.Sign(fx) <> Math.Sign(fNext)) Then
+                low = x : high = nextX
+                Return
+            End If
+            If nextX >= hi Then Return
+            x = nextX : fx = fNext
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The x in [low, high] where the function of code equals target, by Brent's method to
+    ''' tolerance within maxIterations steps; -1.7E+308 when the ends do not bracket it or it is
+    ''' not found.
+    ''' </summary>
+    Function FindRoot(ByVal code As Integer, ByVal target As Double, ByVal low As Double, ByVal high As Double, ByVal tolerance As Double, ByRef parameters() As Double, ByVal maxIterations As Integer) As Double
+        Dim values() As Double = parameters
+        Dim root As Double
+        If low >= high Then Return -1.7E+308
+        Try
+            If MathNet.Numerics.RootFinding.Brent.TryFindRoot(Function(x) RootFunction(code, x, values) - target, low, high, tolerance, maxIterations, root) Then Return root
+        Catch ex As ArithmeticException
+        End Try
+        Return -1.7E+308
+    End Function
+
 End Module
 End Namespace
