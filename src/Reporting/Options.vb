@@ -46,5 +46,14 @@ Partial Friend NotInheritable Class Options
         Dim UpperLimit As Double
     End Structure
 
+    ''' <summary>
+    ''' Which of the three statistics of a square break table a MarginSet computes.
+    ''' </summary>
+    Public Enum TestType
+        Primary = 1
+        Secondary = 2
+        Tertiary = 3
+    End Enum
+
 End Class
 End Namespace

@@ -284,9 +284,9 @@ Partial Module ReportModel
             If value Is Nothing Then
                 _writer.WriteLine("")
             ElseIf TypeOf value Is [Enum] Then
-                _writer.WriteLine(Convert.ToInt64(value).ToString(Globalization.CultureInfo.InvariantCulture))
+                _writer.WriteLine(System.Convert.ToInt64(value).ToString(Globalization.CultureInfo.InvariantCulture))
             Else
-                _writer.WriteLine(Convert.ToString(value, Globalization.CultureInfo.InvariantCulture))
+                _writer.WriteLine(System.Convert.ToString(value, Globalization.CultureInfo.InvariantCulture))
             End If
         End Sub
 
@@ -307,18 +307,117 @@ Partial Module ReportModel
         Public Function ReadBoolean() As Boolean
             Return Boolean.Parse(ReadString())
         End Function
+
+        ''' <summary>Moves the open file to offset bytes from origin; the next read starts there.</summary>
+        Public Sub Seek(ByVal offset As Long, ByVal origin As IO.SeekOrigin)
+            If _reader IsNot Nothing Then
+                _reader.BaseStream.Seek(offset, origin)
+                _reader.DiscardBufferedData()
+            Else
+                _writer.Flush()
+                _writer.BaseStream.Seek(offset, origin)
+            End If
+        End Sub
+
+        ''' <summary>Reads the next record, stored whole (serialized) in the file, into record.</summary>
+        Public Sub ReadRecord(Of T)(ByRef record As T)
+            record = CType(New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Deserialize(_reader.BaseStream), T)
+        End Sub
     End Class
 
     ''' <summary>
     ''' Reads model terms from the specification text of a regression or design search.
     ''' </summary>
     Partial Public Class StringScanner
+
+        ''' <summary>
+        ''' Reads the term list names(row, column) of a rational model into codes(variable, term), the
+        ''' power of each predictor in each term, and their number into termCount. A term is written
+        ''' as letters U, V, W, X for predictors 1 to 4 (Chr(84 + i), as the reports print them),
+        ''' each followed by its power when above 1, lowercase for a negative power: "U2v" is U^2 / V.
+        ''' "^" and "*" may stand inside a term; spaces, commas, semicolons and "+" part terms. The
+        ''' last slot of varNos is the response; a letter beyond the predictors, of a predictor not
+        ''' chosen (varNos 0), or more than maxTerms terms sets errorText to label and the term.
+        ''' </summary>
+        Public Sub ParseDesign(ByVal maxTerms As Integer, ByVal column As Integer, ByVal row As Integer, ByVal varNos() As Integer, ByVal names(,) As String, ByVal label As String, ByRef termCount As Integer, ByRef codes(,) As Integer, ByRef errorText As String)
+            Dim numPredictors As Integer = varNos.GetUpperBound(0) - 1
+            Dim terms() As String = If(names(row, column), "").Split({" "c, ","c, ";"c, "+"c, ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries)
+            termCount = 0
+            ReDim codes(varNos.GetUpperBound(0), terms.Length)
+            For Each term As String In terms
+                termCount += 1
+                If termCount > maxTerms Then
+                    errorText = label & term
+                    Exit Sub
+                End If
+                Dim position As Integer = 0
+                Do While position < term.Length
+                    Dim letter As Char = term(position)
+                    position += 1
+                    If letter = "^"c OrElse letter = "*"c Then Continue Do
+                    Dim variable As Integer = AscW(Char.ToUpperInvariant(letter)) - 84
+                    If variable < 1 OrElse variable > numPredictors OrElse varNos(variable) <= 0 Then
+                        errorText = label & term
+                        Exit Sub
+                    End If
+                    Do While position < term.Length AndAlso term(position) = "^"c
+                        position += 1
+                    Loop
+                    Dim digits As Integer = position
+                    Do While position < term.Length AndAlso Char.IsDigit(term(position))
+                        position += 1
+                    Loop
+                    Dim power As Integer = If(position > digits, CInt(term.Substring(digits, position - digits)), 1)
+                    codes(variable, termCount) += If(Char.IsLower(letter), -power, power)
+                Loop
+            Next
+        End Sub
+
+        ''' <summary>The term list reader under the name the rational regression calls.</summary>
+        Public Sub ReadTerms(ByVal maxTerms As Integer, ByVal column As Integer, ByVal row As Integer, ByVal varNos() As Integer, ByVal names(,) As String, ByVal label As String, ByRef termCount As Integer, ByRef codes(,) As Integer, ByRef errorText As String)
+            ParseDesign(maxTerms, column, row, varNos, names, label, termCount, codes, errorText)
+        End Sub
     End Class
 
     ''' <summary>
-    ''' Undo entry for a change of the filter selection of a variable.
+    ''' Undo entry for a change of the filters of a variable: the filter and advanced filter it is
+    ''' given, beside those it had. FirstChanged and SecondChanged tell which of the two differ.
     ''' </summary>
     Partial Public Class ViewportUndo
+        Inherits FarPoint.Win.Spread.UndoRedo.UndoAction
+        Private ReadOnly _varNo As Integer
+        Private ReadOnly _before As ImportModels.VarInfoType
+        Private ReadOnly _after As ImportModels.VarInfoType
+        Public ReadOnly FirstChanged As Boolean
+        Public ReadOnly SecondChanged As Boolean
+
+        Public Sub New(ByVal varNo As Integer, ByVal filter As String, ByVal advancedFilter As String)
+            _varNo = varNo
+            CellWriter.GetVarInfo(ImportModels.ChartColumnCodes.Filter, varNo, _before)
+            _after = _before
+            _after.Filter = filter
+            _after.AdvancedFilter = advancedFilter
+            FirstChanged = _before.Filter <> filter
+            SecondChanged = _before.AdvancedFilter <> advancedFilter
+        End Sub
+
+        Public Overrides Function PerformUndoAction(ByVal sender As Object) As Boolean
+            Return Apply(_after)
+        End Function
+
+        Protected Overrides Function SaveUndoState() As Boolean
+            Return True
+        End Function
+
+        Public Overrides Function Undo(ByVal sender As Object) As Boolean
+            Return Apply(_before)
+        End Function
+
+        Private Function Apply(ByVal info As ImportModels.VarInfoType) As Boolean
+            CellWriter.PutVarInfo(ImportModels.ChartColumnCodes.Filter, _varNo, info)
+            CellWriter.PutVarInfo(ImportModels.ChartColumnCodes.AdvancedFilter, _varNo, info)
+            Return True
+        End Function
     End Class
 
 End Module
