@@ -1484,7 +1484,7 @@ Partial Module ScatterPlots
         Dim Info As Double
         Dim Labels As LabelSubstitutesType
         Dim Look As Integer
-        Dim M As Double
+        Dim M As BootSettings.MRType
         Dim MetaFileName As String
         Dim N As Double
         Dim N1 As Double
@@ -1518,6 +1518,7 @@ Partial Module ScatterPlots
             If GS IsNot Nothing Then cloned.GS = CType(GS.Clone, Double())
             cloned.GSParms = CType(GSParms.Clone, Results.GSPlotParms)
             cloned.Labels = CType(Labels.Clone, LabelSubstitutesType)
+            cloned.M = CType(M.Clone, BootSettings.MRType)
             Return cloned
         End Function
     End Structure

@@ -644,6 +644,21 @@ Partial Friend NotInheritable Class SectionVariable
         Dim T1 As Double
         Dim P1 As Double
         Dim P2 As Double
+
+        ''' <summary>
+        ''' A stage's table taken from the procedure's input counts (Prop2Inference2014): successes
+        ''' and failures of each group and the group sizes, as ProportionStatistics reads them.
+        ''' </summary>
+        Public Shared Widening Operator CType(ByVal input As CategoryModels.InputRecordType) As P2TableType
+            Dim table As P2TableType
+            table.c445958fa8db26e97e3dbcd02c5944c3d = input.Count1
+            table.c2993bfbaac794b0e8ed34de88b761fa5 = input.Other1
+            table.c2ef998ad1736323ec44d6a51083bf7d2 = input.Count2
+            table.c5d26343922600d3355d48ce8cf5cf2a7 = input.Other2
+            table.c46ccc2adfc37dcd2357be0bb28bbed86 = input.Total1
+            table.c0050e7f8ef4a3a4556266d31d0cb6ad7 = input.Total2
+            Return table
+        End Operator
     End Structure
 
     ''' <summary>
