@@ -11,7 +11,6 @@ Partial Module Analysis3
     ''' the model, the fixed predictors and the design.
     ''' </summary>
     <Serializable()> Structure AnalysisData
-        Dim AC() As Double
         Dim ActGM As Integer
         Dim ActGMLevel As Double
         Dim ActRM As Integer
@@ -81,7 +80,7 @@ Partial Module Analysis3
         Dim nObs() As Integer
         Dim NOBSp() As Integer
         Dim NoConstant As Integer
-        Dim NonmissingCriterion As Double
+        Dim NonmissingCriterion As MxM_IterationType
         Dim NonZeroVar As Double
         Dim NumBlups As Integer
         Dim NumColsX As Integer
@@ -119,7 +118,7 @@ Partial Module Analysis3
         Dim PopModel As Integer
         Dim Progress As MxM_ProgressType
         Dim REMLHarmTol As Double
-        Dim Repeated() As Integer
+        Dim Repeated() As MxM_PatternType
         Dim RepTimeVariable As Integer
         Dim ResponseVar As Factors.FactorType
         Dim RhoVar As Integer
@@ -181,6 +180,16 @@ Partial Module Analysis3
                 Return MxM_tParm
             End Get
         End Property
+
+        ''' <summary>The repeated (residual) covariance patterns, as ModelDataLoader fills them.</summary>
+        Property AC As MxM_PatternType()
+            Get
+                Return Repeated
+            End Get
+            Set(ByVal value As MxM_PatternType())
+                Repeated = value
+            End Set
+        End Property
     End Structure
 
     <Serializable()> Structure MxM_BetListType
@@ -209,6 +218,22 @@ Partial Module Analysis3
     ''' <summary>
     ''' Gradient and covariance of a Newton step and its convergence measures.
     ''' </summary>
+    ''' <summary>
+    ''' Iteration limits and tolerances of the likelihood search as the model loader reads them.
+    ''' </summary>
+    <Serializable()> Structure MxM_IterationType
+        Dim ExpandLimit As Double
+        Dim HalvingLimit As Double
+        Dim HarmIter As Integer
+        Dim Iter As Integer
+        Dim MaxIter As Integer
+        Dim MinCount As Integer
+        Dim REMLHarmTol As Double
+        Dim Tolerance As Double
+        Dim TolStr As Double
+        Dim Value As Double
+    End Structure
+
     <Serializable()> Structure MxM_HyType
         Dim ConvHAbs As Double
         Dim ConvHRel As Double
@@ -301,6 +326,17 @@ Partial Module Analysis3
         Dim Width As Double
     End Structure
 
+    ''' <summary>
+    ''' One repeated (residual) covariance pattern: its name and number, whether it is
+    ''' heterogeneous, and the grouping variable (Id 0 for none).
+    ''' </summary>
+    <Serializable()> Structure MxM_PatternType
+        Dim GroupVar As MxM_CovVarType
+        Dim Heterogeneous As Integer
+        Dim Pattern As Integer
+        Dim PatternName As String
+    End Structure
+
     <Serializable()> Structure MxM_PermType
         Dim B() As Double
         Dim EVE As Double
@@ -379,8 +415,18 @@ Partial Module Analysis3
         Dim Grp() As Integer
     End Structure
 
+    ''' <summary>
+    ''' Nonzero entries of one row of a random-effects design block: N of them, in columns i() with
+    ''' values Z().
+    ''' </summary>
+    <Serializable()> Structure MxM_SparseRowType
+        Dim i() As Integer
+        Dim N As Integer
+        Dim Z() As Double
+    End Structure
+
     <Serializable()> Structure MxM_ZrType
-        Dim H() As Double
+        Dim H() As MxM_SparseRowType
     End Structure
 
 End Module
