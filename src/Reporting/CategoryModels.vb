@@ -709,7 +709,7 @@ Partial Module CategoryModels
         Dim c23782498bba95cec0c8d5e38b5318831 As Integer
         Dim c2cc7103d59b7f98b50c889bb99eb3998 As Integer
         Dim c324b5a93a2823916d1fb6ead8e773191 As Integer
-        Dim c3f6f3f3a06c141041dcca45a14c35ada() As Integer
+        Dim c3f6f3f3a06c141041dcca45a14c35ada() As PrintRecords.StatResult
         Dim c40264372bdfef5e36352a1746a609764 As Integer
         Dim c40ad80a7ba67d7e4a881062ac5852001 As Integer
         Dim c4769fc3994d145c5477fba2c19b6af88 As Integer
@@ -1180,7 +1180,7 @@ Partial Module CategoryModels
         Dim OddsLimitA As ConfidenceLimits.ConLimType
         Dim OddsLimitB As ConfidenceLimits.ConLimType
         Dim OddsMargin As Double
-        Dim OddsRatio As Double
+        Dim OddsRatio As IntervalOptionType
         Dim OddsTest1 As Double
         Dim OddsTest2 As Double
         Dim OnetoTwoClrs As Double

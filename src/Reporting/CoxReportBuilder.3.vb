@@ -124,9 +124,9 @@ Namespace Reporting
                                 For _factorIndex = 1 To _analysis.NumCatVars
                                     _marginLeft = _factorIndex + _analysis.NumXVars
                                     With _analysis.Mdl.Vars(_marginLeft)
-                                        ' N2.Total advances in step with N1, so this addresses the
+                                        ' RowTotals.Total advances in step with N1, so this addresses the
                                         ' same record as the enclosing With.
-                                        LogLinearModelHelpers.AddUniqueObject(_extraValues(.Var.VarNo), .Var.DataType, _analysis.Mdl.Cat(_factorIndex).NumC, _analysis.Mdl.Cat(_factorIndex).C, _records(_analysis.N2.Total).CI(_factorIndex))
+                                        LogLinearModelHelpers.AddUniqueObject(_extraValues(.Var.VarNo), .Var.DataType, _analysis.Mdl.Cat(_factorIndex).NumC, _analysis.Mdl.Cat(_factorIndex).C, _records(_analysis.RowTotals.Total).CI(_factorIndex))
                                     End With
                                 Next
                             End If

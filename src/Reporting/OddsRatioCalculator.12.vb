@@ -33,11 +33,11 @@ Partial Module OddsRatioCalculator
 
       'Odds ratio
       If (.cij <> 0.0) And (.bij <> 0.0) Then
-        .OddsRatio = .aij * .dij / (.cij * .bij)
+        .OddsRatio.CI.Value = .aij * .dij / (.cij * .bij)
       Else
         ' -1.7E+308 marks an undefined value. The same marker is used for the likelihood-ratio and
         ' chi-square results.
-        .OddsRatio = -1.7E+308
+        .OddsRatio.CI.Value = -1.7E+308
       End If
 
       'Pooled proportion
