@@ -56,6 +56,8 @@ Partial Module ScatterPlots
         Dim Ref As RefStructure
         Dim Scale As Integer
         Dim ScaleOpposite As Double
+        ''' <summary>The side the axis is drawn at: 0 left, 1 right, 2 top, 3 bottom.</summary>
+        Dim Slot As Integer
         Dim Slope As Double
         Dim TickMajor As GridParmsType
         Dim TickMinor As GridParmsType
@@ -382,7 +384,7 @@ Partial Module ScatterPlots
     <Serializable()> Structure LabelSubstitutesType : Implements ICloneable
         Dim C As String
         Dim D As String
-        Dim Distribution As Double
+        Dim Distribution As String
         Dim G As String
         Dim GV As String
         Dim M As String
@@ -885,8 +887,8 @@ Partial Module ScatterPlots
         Dim ShowAxis() As Double
         Dim ShowLegend As Integer
         Dim Slope() As Double
-        Dim Title1() As String
-        Dim Title2() As String
+        Dim Title1() As Integer
+        Dim Title2() As Integer
         Dim VertDirection As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
@@ -904,8 +906,8 @@ Partial Module ScatterPlots
             If Min IsNot Nothing Then cloned.Min = CType(Min.Clone, Double())
             If ShowAxis IsNot Nothing Then cloned.ShowAxis = CType(ShowAxis.Clone, Double())
             If Slope IsNot Nothing Then cloned.Slope = CType(Slope.Clone, Double())
-            If Title1 IsNot Nothing Then cloned.Title1 = CType(Title1.Clone, String())
-            If Title2 IsNot Nothing Then cloned.Title2 = CType(Title2.Clone, String())
+            If Title1 IsNot Nothing Then cloned.Title1 = CType(Title1.Clone, Integer())
+            If Title2 IsNot Nothing Then cloned.Title2 = CType(Title2.Clone, Integer())
             Return cloned
         End Function
 
@@ -1265,7 +1267,7 @@ Partial Module ScatterPlots
         Dim RefLab() As String
         Dim RefValue() As Integer
         Dim [Type] As Integer
-        Dim XMajor() As Integer
+        Dim XMajor() As Double
         Dim XMinor() As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
@@ -1273,7 +1275,7 @@ Partial Module ScatterPlots
             cloned.Label = CType(Label.Clone, TextLineStructure)
             If RefLab IsNot Nothing Then cloned.RefLab = CType(RefLab.Clone, String())
             If RefValue IsNot Nothing Then cloned.RefValue = CType(RefValue.Clone, Integer())
-            If XMajor IsNot Nothing Then cloned.XMajor = CType(XMajor.Clone, Integer())
+            If XMajor IsNot Nothing Then cloned.XMajor = CType(XMajor.Clone, Double())
             If XMinor IsNot Nothing Then cloned.XMinor = CType(XMinor.Clone, Double())
             Return cloned
         End Function
