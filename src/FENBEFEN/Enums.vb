@@ -457,6 +457,14 @@ Partial Public Module Enums
     End Enum
 
     ''' <summary>
+    ''' Where a pie slice takes its size or offset from: 0 (unset) its own group entry,
+    ''' ConstantByGroup the entry of group 0 for every slice.
+    ''' </summary>
+    Public Enum _ValueType
+        ConstantByGroup = 1
+    End Enum
+
+    ''' <summary>
     ''' Procedure numbers (ProcIdNum) under the names the panel and layout code test them by.
     ''' </summary>
     Public Enum ReportKind
