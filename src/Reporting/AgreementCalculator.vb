@@ -37,5 +37,25 @@ Module AgreementCalculator
         ComputeAgreement(first, second, diff, eq, agr)
     End Sub
 
+    ''' <summary>
+    ''' The Bland-Altman plot: the points of data (mean of the two methods on X, their difference
+    ''' on Y) with the bias sp.Agr.DiffMean and the limits of agreement sp.Agr.LowLimit and UpLimit
+    ''' drawn across it (each labelled by its value), written as the scatter plots are.
+    ''' </summary>
+    Sub CreatePlot(ByRef sp As ScatterPlots.SpInParmsType, ByRef data() As ScatterPlots.PlotArrayType, ByRef numPlots As Integer, ByRef fileNames() As String, ByRef inString As String, ByRef panel As FENBEFEN.PanelFrm)
+        PlotWriter2.AddMetaFile(sp, numPlots, fileNames, "ScatterPlot")
+        Dim window As FENBEFEN.ScatterPlotFrm1 = AppContext.ActiveDocument.ScatterPlotFrm1
+        PlotWriter2.EditSettings(window, window.PlotSetup, sp, data, inString)
+        Dim lines() As Double = {Missing, Missing, sp.Agr.DiffMean, sp.Agr.LowLimit, sp.Agr.UpLimit}
+        Dim plotted As ScatterPlots.SpInParmsType = CType(sp.Clone, ScatterPlots.SpInParmsType)
+        plotted.NumGroups = 4
+        ReDim plotted.GroupName(4)
+        If sp.GroupName IsNot Nothing AndAlso sp.GroupName.Length > 1 Then plotted.GroupName(1) = sp.GroupName(1)
+        For group As Integer = 2 To 4
+            plotted.GroupName(group) = If(lines(group) = Missing, "", lines(group).ToString("G4"))
+        Next
+        PlotWriter2.DrawScatterPlot(plotted, data, False, Function(group As Integer, x As Double) lines(group))
+    End Sub
+
 End Module
 End Namespace
