@@ -17,7 +17,7 @@ Public Class VarSelFrm
                                   ByVal caption As String, ByVal related As String, ByVal owner As PanelFrm)
         Using picker As New VarSelFrm
             Dim sheet As FarPoint.Win.Spread.SheetView = AppContext.ActiveDocument.GridForm.DataSheet
-            Dim chosen() As String = Split(Trim(text), " ")
+            Dim chosen() As String = Strings.Split(Trim(text), " ")
             picker.Text = caption
             If multiple Then picker.ListBox_Variables.SelectionMode = SelectionMode.MultiExtended
             For column As Integer = 0 To sheet.ColumnCount - 1
