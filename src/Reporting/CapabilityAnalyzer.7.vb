@@ -90,15 +90,15 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 	End Sub
 
 	Private Sub SetReportTitles
-		HeightKind.PageTitle.Title = Headers(1)
-		HeightKind.PageTitle.Line1a = Headers(19)
-		HeightKind.PageTitle.Line1b = Summary
+		HeightKind.Ptt.Title = Headers(1)
+		HeightKind.Ptt.Line1a = Headers(19)
+		HeightKind.Ptt.Line1b = Summary
 		If _chartParams.ReportSubTitle > "" Then
-			HeightKind.PageTitle.Line2a = Headers(122)
-			HeightKind.PageTitle.Line2b = _chartParams.ReportSubTitle
+			HeightKind.Ptt.Line2a = Headers(122)
+			HeightKind.Ptt.Line2b = _chartParams.ReportSubTitle
 		End If
-		HeightKind.PageTitle.Line3a = ""
-		HeightKind.PageTitle.Line3b = ""
+		HeightKind.Ptt.Line3a = ""
+		HeightKind.Ptt.Line3b = ""
 	End Sub
 
 	Private Sub ComputeControlLimits

@@ -56,6 +56,8 @@ Partial Module ScatterPlots
         Dim Ref As RefStructure
         Dim Scale As Integer
         Dim ScaleOpposite As Double
+        ''' <summary>The side the axis is drawn at: 0 left, 1 right, 2 top, 3 bottom.</summary>
+        Dim Slot As Integer
         Dim Slope As Double
         Dim TickMajor As GridParmsType
         Dim TickMinor As GridParmsType
@@ -170,6 +172,7 @@ Partial Module ScatterPlots
     End Structure
 
     <Serializable()> Structure ErrorBoundsType
+        Dim N As Integer
         Dim UserDelta As Double
         Dim UserLowerBound As Double
         Dim UserUpperBound As Double
@@ -378,39 +381,10 @@ Partial Module ScatterPlots
         Dim SumYY As Double
     End Structure
 
-    <Serializable()> Structure GSParmsType : Implements ICloneable
-        Dim ActiveLabel() As String
-        Dim CrossedEfficacy As Integer
-        Dim CrossedFutility As Integer
-        Dim GSDesign As Double
-        Dim GSDirection As Double
-        Dim GSPlotType As Integer
-        ''' <summary>Whether overlapping efficacy and futility bounds are kept as solved.</summary>
-        Dim KeepOverlapped As Integer
-        Dim LineUpDown() As Integer
-        Dim OrigLabel() As String
-
-        Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim cloned As GSParmsType = Me
-            If ActiveLabel IsNot Nothing Then cloned.ActiveLabel = CType(ActiveLabel.Clone, String())
-            If LineUpDown IsNot Nothing Then cloned.LineUpDown = CType(LineUpDown.Clone, Integer())
-            If OrigLabel IsNot Nothing Then cloned.OrigLabel = CType(OrigLabel.Clone, String())
-            Return cloned
-        End Function
-
-        ''' <summary>Ten empty look labels and line directions, nothing crossed.</summary>
-        Friend Sub Initialize()
-            ReDim ActiveLabel(9)
-            ReDim OrigLabel(9)
-            ReDim LineUpDown(9)
-            CrossedEfficacy = 0
-            CrossedFutility = 0
-        End Sub
-    End Structure
-
     <Serializable()> Structure LabelSubstitutesType : Implements ICloneable
+        Dim C As String
         Dim D As String
-        Dim Distribution As Double
+        Dim Distribution As String
         Dim G As String
         Dim GV As String
         Dim M As String
@@ -424,6 +398,7 @@ Partial Module ScatterPlots
         Dim XVarDataType As Integer
         Dim Y As String
         Dim YVar As String
+        Dim YErr As String
         Dim YVarDataType As Integer
         Dim Z As String
         Dim ZVar As String
@@ -437,6 +412,7 @@ Partial Module ScatterPlots
         Friend Sub Initialize()
             D = "" : Distribution = "" : G = "" : GV = "" : M = "" : Model = "" : S = ""
             T = "" : T1 = "" : T2 = "" : X = "" : XVar = "" : Y = "" : YVar = "" : Z = "" : ZVar = ""
+            C = "" : YErr = ""
             XVarDataType = 0
             YVarDataType = 0
         End Sub
@@ -911,8 +887,8 @@ Partial Module ScatterPlots
         Dim ShowAxis() As Double
         Dim ShowLegend As Integer
         Dim Slope() As Double
-        Dim Title1() As String
-        Dim Title2() As String
+        Dim Title1() As Integer
+        Dim Title2() As Integer
         Dim VertDirection As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
@@ -930,8 +906,8 @@ Partial Module ScatterPlots
             If Min IsNot Nothing Then cloned.Min = CType(Min.Clone, Double())
             If ShowAxis IsNot Nothing Then cloned.ShowAxis = CType(ShowAxis.Clone, Double())
             If Slope IsNot Nothing Then cloned.Slope = CType(Slope.Clone, Double())
-            If Title1 IsNot Nothing Then cloned.Title1 = CType(Title1.Clone, String())
-            If Title2 IsNot Nothing Then cloned.Title2 = CType(Title2.Clone, String())
+            If Title1 IsNot Nothing Then cloned.Title1 = CType(Title1.Clone, Integer())
+            If Title2 IsNot Nothing Then cloned.Title2 = CType(Title2.Clone, Integer())
             Return cloned
         End Function
 
@@ -1105,6 +1081,7 @@ Partial Module ScatterPlots
     End Structure
 
     <Serializable()> Structure PlotArrayType : Implements ICloneable
+        Dim ErrX As ErrorBoundsType
         Dim ErrY As ErrorBoundsType
         Dim F As Double
         Dim Group As Integer
@@ -1290,7 +1267,7 @@ Partial Module ScatterPlots
         Dim RefLab() As String
         Dim RefValue() As Integer
         Dim [Type] As Integer
-        Dim XMajor() As Integer
+        Dim XMajor() As Double
         Dim XMinor() As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
@@ -1298,7 +1275,7 @@ Partial Module ScatterPlots
             cloned.Label = CType(Label.Clone, TextLineStructure)
             If RefLab IsNot Nothing Then cloned.RefLab = CType(RefLab.Clone, String())
             If RefValue IsNot Nothing Then cloned.RefValue = CType(RefValue.Clone, Integer())
-            If XMajor IsNot Nothing Then cloned.XMajor = CType(XMajor.Clone, Integer())
+            If XMajor IsNot Nothing Then cloned.XMajor = CType(XMajor.Clone, Double())
             If XMinor IsNot Nothing Then cloned.XMinor = CType(XMinor.Clone, Double())
             Return cloned
         End Function
@@ -1485,7 +1462,7 @@ Partial Module ScatterPlots
     End Structure
 
     <Serializable()> Structure SpInParmsType : Implements ICloneable
-        Dim Agr As Double
+        Dim Agr As BlandAltman.AgreementType
         Dim Alpha As Double
         Dim CF As FitModels.CFitType
         Dim CG() As FitModels.CFGroupType
@@ -1504,7 +1481,7 @@ Partial Module ScatterPlots
         Dim Grp1Name() As String
         Dim Grp2Name() As String
         Dim GS() As Double
-        Dim GSParms As GSParmsType
+        Dim GSParms As Results.GSPlotParms
         Dim IndPlots As Integer
         Dim Info As Double
         Dim Labels As LabelSubstitutesType
@@ -1541,7 +1518,7 @@ Partial Module ScatterPlots
             If Grp1Name IsNot Nothing Then cloned.Grp1Name = CType(Grp1Name.Clone, String())
             If Grp2Name IsNot Nothing Then cloned.Grp2Name = CType(Grp2Name.Clone, String())
             If GS IsNot Nothing Then cloned.GS = CType(GS.Clone, Double())
-            cloned.GSParms = CType(GSParms.Clone, GSParmsType)
+            cloned.GSParms = CType(GSParms.Clone, Results.GSPlotParms)
             cloned.Labels = CType(Labels.Clone, LabelSubstitutesType)
             Return cloned
         End Function
