@@ -23,10 +23,10 @@ Partial Public NotInheritable Class CircularCorr
                 ReportPrinter.WriteBlankLine(_headerSettings)
                 ReportPrinter.SetRulerSevenTabStops(_rulers(2), 8L, 0.5, 1.8, 2.7, 3.6, 4.6, 5.4, 6.3, 7.2, 0, 1, 1, 1, 1, 1, 1, 1)
                 ReportPrinter.ApplyTabStops(_rulers(2), _headerSettings)
-                ReportPrinter.WriteValueRecord("", 0, "", 0, StringTable.GetString(936403), 0, StringTable.GetString(936403), 0, StringTable.GetString(936914), 0, StringTable.GetString(936914), 0, "", 0, "", 0, _headerSettings)
-                ReportPrinter.WriteValueRecord("", 0, StringTable.GetString(840413), 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, "", 0, _headerSettings)
-                ReportPrinter.WriteValueRecord("", 0, StringTable.GetString(84798), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, "", 0, "", 0, _headerSettings)
-                ReportPrinter.WriteValueRecord(_roseSettings.HeadingGrp, 0, StringTable.GetString(936057), 0, StringTable.GetString(936436), 0, StringTable.GetString(799963), 0, StringTable.GetString(936925), 0, StringTable.GetString(799963), 0, "", 0, "", 0, _headerSettings)
+                ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(936403), 0, StringTable.GetString(936403), 0, StringTable.GetString(936914), 0, StringTable.GetString(936914), 0, "", 0, "", 0, _headerSettings)
+                ReportPrinter.WriteRow("", 0, StringTable.GetString(840413), 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, "", 0, _headerSettings)
+                ReportPrinter.WriteRow("", 0, StringTable.GetString(84798), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, "", 0, "", 0, _headerSettings)
+                ReportPrinter.WriteRow(_roseSettings.HeadingGrp, 0, StringTable.GetString(936057), 0, StringTable.GetString(936436), 0, StringTable.GetString(799963), 0, StringTable.GetString(936925), 0, StringTable.GetString(799963), 0, "", 0, "", 0, _headerSettings)
                 ReportPrinter.ApplyFormatting(_headerSettings, 0, 0)
                 _sectionPhase = 0
             End If
@@ -41,7 +41,7 @@ Partial Public NotInheritable Class CircularCorr
             _rowValues(4) = ValueFormatter.FormatValue(_groupStats(_groupIndex).Stat3, _labelFormatAlt)
             _rowValues(5) = ValueFormatter.FormatValue(_groupStats(_groupIndex).Stat4, _labelFormatAlt)
             _rowValues(6) = ValueFormatter.FormatValue(_groupStats(_groupIndex).Stat5, _labelFormatAlt)
-            ReportPrinter.WriteValueRecord(_rowValues(1), _zeroPad, _rowValues(2), _zeroPad, _rowValues(3), _zeroPad, _rowValues(4), _zeroPad, _rowValues(5), _zeroPad, _rowValues(6), _zeroPad, _rowValues(7), _zeroPad, _rowValues(8), _zeroPad, _headerSettings)
+            ReportPrinter.WriteRow(_rowValues(1), _zeroPad, _rowValues(2), _zeroPad, _rowValues(3), _zeroPad, _rowValues(4), _zeroPad, _rowValues(5), _zeroPad, _rowValues(6), _zeroPad, _rowValues(7), _zeroPad, _rowValues(8), _zeroPad, _headerSettings)
             ' The page break is only taken when more groups follow, so the last row never triggers
             ' one.
             If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit And _groupIndex < _roseSettings.NumGroups Then
