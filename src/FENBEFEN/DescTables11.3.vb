@@ -53,8 +53,8 @@ Partial Public NotInheritable Class DescTables11
                 End If
                 If ItemIds(G) = TypeBreak Then
                     Context.ColumnCount += 1
-                    Sections(Context.ColumnCount).VarNum = G
-                    Sections(Context.ColumnCount).DecPlaces(0) = 1
+                    Sections(Context.ColumnCount).RowNumber = G
+                    Sections(Context.ColumnCount).Flags(0) = 1
                 End If
             Next G
 

@@ -483,12 +483,12 @@ Partial Module AnalysisHelpers
             ' MaxIndex is 0, a row is also dropped if any entry flagged by Weights has Var equal
             ' to 1. With RowCount 0 and MaxIndex not 0, every row is kept.
             If ogt.RowCount > 0 Then
-                y = BreakVariableLoader.SelectInt(CInt(kz(r).Var(ogt.Seed) = ogt.RowCount), 1, 0)
+                y = BreakVariableLoader.SelectInt(CInt(kz(r).Flags(ogt.Seed) = ogt.RowCount), 1, 0)
                 If y = 1 Then
                     If ogt.MaxIndex = 0 Then
                         For pnt = 1 To ogt.MinIndex
                             If ogt.Weights(pnt) = 1 Then
-                                If kz(r).Var(pnt) = 1 Then y = 0
+                                If kz(r).Flags(pnt) = 1 Then y = 0
                             End If
                         Next
                     End If
@@ -497,7 +497,7 @@ Partial Module AnalysisHelpers
                 y = 1
                 For pnt = 1 To ogt.MinIndex
                     If ogt.Weights(pnt) = 1 Then
-                        If kz(r).Var(pnt) = 1 Then y = 0
+                        If kz(r).Flags(pnt) = 1 Then y = 0
                     End If
                 Next
             Else
@@ -506,7 +506,7 @@ Partial Module AnalysisHelpers
             ' y is an Integer, so any non-zero value counts as selected.
             If y Then
                 Dim rw As Integer
-                rw = kz(r).Row
+                rw = kz(r).RowNumber
                 ' Without a weight variable each row weighs 1. Negative weights are clamped to 0
                 ' and a missing weight counts as 0; both send the row to Beta below.
                 If Val.VarNo > 0 Then
