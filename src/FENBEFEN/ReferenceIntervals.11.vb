@@ -21,7 +21,7 @@ Partial Public NotInheritable Class ReferenceIntervals
                 Call ReportPrinter.WriteBlankLine(_report)
                 Call ReportPrinter.ApplyFormatting(_report, 1, 1)
 
-                Call ReportPrinter.WriteCells(_cells(_rowIndex, 1).Value, 0, _report)
+                Call ReportPrinter.WriteCells(_cells(_rowIndex, 1).Label, 0, _report)
                 Call ReportPrinter.ApplyFormatting(_report, 0, 0)
             End If
 
@@ -43,9 +43,9 @@ Partial Public NotInheritable Class ReferenceIntervals
 
                 With _cells(_rowIndex, J)
                     If (_intervalCount < 2) Then
-                        _rowValues(0) = .Value
+                        _rowValues(0) = .Label
                     Else
-                        _rowValues(0) = .Xvalue
+                        _rowValues(0) = .GroupLabel
                     End If
 
                     _rowValues(1) = .NN

@@ -23,7 +23,7 @@ Partial Public NotInheritable Class ReferenceIntervals
          If _rowCount > 1 And _intervalCount > 1 Then
             ReportPrinter.WriteBlankLine(_report)
             ReportPrinter.ApplyFormatting(_report, 1, 1)
-            ReportPrinter.WriteCells(_cells(_rowIndex, 1).Level, 0, _report)
+            ReportPrinter.WriteCells(_cells(_rowIndex, 1).Label, 0, _report)
             ReportPrinter.ApplyFormatting(_report, 0, 0)
          End If
 
@@ -48,9 +48,9 @@ Partial Public NotInheritable Class ReferenceIntervals
 
             ' With a single interval the level names the row. Otherwise the column's label does.
             If _intervalCount < 2 Then
-               _rowValues(0) = _cells(_rowIndex, JJ).Level
-            Else
                _rowValues(0) = _cells(_rowIndex, JJ).Label
+            Else
+               _rowValues(0) = _cells(_rowIndex, JJ).GroupLabel
             End If
             _rowValues(1) = _cells(_rowIndex, JJ).Stat
 
