@@ -67,7 +67,7 @@ Partial Public NotInheritable Class TwoMeansGS
                     PValBnd = -1.7E+308
                     Select Case _looks(0).AlternativeHypo
                         Case 0
-                            PValBnd = NormalDistribution.NormalCdf(.Del(.iDelRptId).EffBndLow(ilk) + 1 - NormalDistribution.NormalCdf(.Del(.iDelRptId).EffBndUp(ilk)))
+                            PValBnd = NormalDistribution.NormalCdf(.Del(.iDelRptId).EffBndLow(ilk)) + 1 - NormalDistribution.NormalCdf(.Del(.iDelRptId).EffBndUp(ilk))
                         Case 1
                             PValBnd = NormalDistribution.NormalCdf(.Del(.iDelRptId).EffBndLow(ilk))
                         Case 2
@@ -95,7 +95,7 @@ Partial Public NotInheritable Class TwoMeansGS
 
                     Select Case _looks(0).AlternativeHypo
                         Case 0
-                            PValBnd = NormalDistribution.NormalCdf(.Del(.iDelRptId).EffBndLow(ilk) + 1 - NormalDistribution.NormalCdf(.Del(.iDelRptId).EffBndUp(ilk)))
+                            PValBnd = NormalDistribution.NormalCdf(.Del(.iDelRptId).EffBndLow(ilk)) + 1 - NormalDistribution.NormalCdf(.Del(.iDelRptId).EffBndUp(ilk))
                         Case 1
                             PValBnd = NormalDistribution.NormalCdf(.Del(.iDelRptId).EffBndLow(ilk))
                         Case 2
