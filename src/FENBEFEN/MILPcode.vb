@@ -544,11 +544,11 @@ gProb_Cont:
                     Dim eType As Extreme.Mathematics.Optimization.ConstraintType
                     Select Case ModelRows(r).RowType
                         Case 1
-                            eType = Extreme.Mathematics.Optimization.ConstraintType.GreaterThanOrEqualTo
-                        Case 2
-                            eType = Extreme.Mathematics.Optimization.ConstraintType.EqualTo
-                        Case 3
                             eType = Extreme.Mathematics.Optimization.ConstraintType.LessThanOrEqualTo
+                        Case 2
+                            eType = Extreme.Mathematics.Optimization.ConstraintType.GreaterThanOrEqualTo
+                        Case 3
+                            eType = Extreme.Mathematics.Optimization.ConstraintType.EqualTo
                     End Select
                     Dim x1 As Extreme.Mathematics.Optimization.LinearConstraint
                     ' Only rows of type 1, 2 or 3 become constraints. The objective, binary and

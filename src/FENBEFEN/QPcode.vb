@@ -495,11 +495,11 @@ ErrorLine:
             ConstraintName = StringTable.GetString(2586) & iLoop.ToString()
             Select Case MAT(kMin).Constraint
                 Case 1
-                    Prog = ConstraintType.GreaterThanOrEqual
-                Case 2
-                    Prog = ConstraintType.Equal
-                Case 3
                     Prog = ConstraintType.LessThanOrEqual
+                Case 2
+                    Prog = ConstraintType.GreaterThanOrEqual
+                Case 3
+                    Prog = ConstraintType.Equal
             End Select
             Dim LCon As LinearConstraint
             LCon = QP.AddLinearConstraint(ConstraintName, Vector.Create(ActNum), Prog, MAT(kMin).Value)
