@@ -78,7 +78,7 @@ Partial Friend NotInheritable Class BoxPlotDataBuilder
         Private Title As String 'Used to create variable names for regression
         Private SubModel As CategoryModels.MRSubMDLType
         Private StandardError As Double
-        Private MatrixPrinter As MatrixPrinter.MatPrintType 'If we print a matrix, how are pages divided up, normally they are divided left to right and up to down
+        Private MatrixLayout As MatrixPrinter.MatPrintType 'If we print a matrix, how are pages divided up, normally they are divided left to right and up to down
         Private PredictorCount As Integer
         Private Dimension As Integer
         Private Iterations As Integer

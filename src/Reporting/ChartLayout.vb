@@ -13,7 +13,7 @@ Partial Friend NotInheritable Class ChartLayout
     Dim LabelCount As Integer, YLabel As String, Level As Integer
     Dim Footer As String, Subtitle As String, Caption As String, LegendText As String, Tolerance As Double
     Dim StartRow As Integer, EndRow As Integer, StartColumn As Integer, FileName As String, DataSource As String
-    Dim Mode As Integer, Format As String, MarkerSize As Integer, LineWidth As Integer, FontSize As Integer
+    Dim Mode As Integer, MarkerSize As Integer, LineWidth As Integer, FontSize As Integer
     Dim ColorName As String, Style As Integer, Pattern As String
     ''' <summary>
     ''' Flag is Int16, so it only holds -32768 to 32767. With overflow checking on, storing a larger

@@ -224,7 +224,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
    Private SecondaryScatterInput As ReportTypes.ScatPlotInType
    Private Sections(1) As ReportTypes.SectionListType
    Private ValueEntries() As DataTypes.ValueType
-   Private MatrixPrinter As MatrixPrinter.MatPrintType
+   Private MatrixLayout As MatrixPrinter.MatPrintType
    Private ExtraData As Object
    Private ColumnNames() As String
    Private PrintOptionsData As ReportTypes.AxisSettingsType
