@@ -1,0 +1,14 @@
+Namespace Reporting
+Partial Friend NotInheritable Class BoxPlotReport
+
+    ''' <summary>The report of the pair just compared (HypothesisTests.WriteTwoSampleReport).</summary>
+    Private Sub ISSRWT()
+        ReportPrinter.SetStandardRulers(_rulers, 12)
+        HypothesisTests.WriteTwoSampleReport(_columnHeaders(1), _dataFilePath, _reportTitle, _meanOption, _secondMeanOption,
+            _ttest, _equalVarianceOption, _mannWhitneyOption, _normalityTestOne, _normalityTestTwo,
+            _lowerQuartile, _medianValue, _upperQuartile, _modeValue,
+            _firstLabel, _dataSourcePath, _columnIndex, _labels, _breakIndex, _columnHeaders, _rulers, _sectionList, _document)
+    End Sub
+
+End Class
+End Namespace
