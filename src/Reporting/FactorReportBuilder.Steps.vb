@@ -18,7 +18,7 @@ Namespace Reporting
         Private Sub WriteSectionSummary()
             HypothesisTests.WriteTwoSampleReport(ReportStrings(1), FirstReportLine, SecondReportLine, FirstGroupStats, SecondGroupStats,
                 TwoSampleTTest, VarianceType, MannWhitneyData, FirstNormTest, SecondNormTest, YMin, Slope, YMax, Intercept,
-                SecondExpression, FirstSummaryText, CountC, FirstLabels, RulerCount, ReportStrings, Rulers, Sections, HeType)
+                SecondExpression, SecondSummaryText, CountC, FirstLabels, RulerCount, ReportStrings, Rulers, Sections, HeType)
             If CorrelationItems(0).RunOptions.Active <> 0 Then BuildReport()
         End Sub
 

@@ -1,6 +1,8 @@
 Namespace Reporting
 Partial Module HypothesisTests
 
+    Private Const Missing As Double = -1.7E+308
+
     ''' <summary>
     ''' Writes the report of one two-sample comparison as the two-sample procedures compute it:
     ''' each group's descriptive statistics, the equal- and unequal-variance t tests and the z test
