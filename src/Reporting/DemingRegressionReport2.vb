@@ -50,7 +50,7 @@ Partial Friend NotInheritable Class DemingRegressionReport2
         ' Any runtime error from here on shows the fatal-error message and resumes at L0, so the
         ' cursor is reset and the page display is still refreshed.
         On Error GoTo L1
-        InitializeMessageTexts()
+        ValueTools.LoadMessages(procedureId, _messageTexts)
         ReportPrinter.InitializeRuler(_textDocument.TitleRuler)
         InitRulers()
         Select Case _regression.Y_InputType

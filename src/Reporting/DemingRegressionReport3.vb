@@ -65,7 +65,7 @@ Partial Friend NotInheritable Class DemingRegressionReport3
         ' restores the cursor and refreshes the display.
         On Error GoTo ErrorHandler
 
-        LoadOutputLabels()
+        ValueTools.LoadLabelTexts(procId, OutputLabels)
         Call ReportPrinter.InitializeRuler(OutputDocument.TitleRuler)
         Call InitRulers()
 
