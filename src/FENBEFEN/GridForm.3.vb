@@ -56,6 +56,13 @@ Partial Public Class GridForm
         FilterEngine.UpdateFilterButton()
     End Sub
 
+    ''' <summary>Notes that the sheet holds transformed variables and how they are recalculated.</summary>
+    Friend Sub MarkTransforms(ByVal autoRecalc As Boolean, ByVal silentRecalc As Boolean)
+        SheetInfo.HasTransforms = True
+        SheetInfo.AutoRecalc = autoRecalc
+        SheetInfo.SilentRecalc = silentRecalc
+    End Sub
+
     Friend Sub SetFilterIsSet(ByVal isSet As Boolean)
         DocumentState.HasFilter = isSet
     End Sub

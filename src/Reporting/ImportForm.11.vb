@@ -176,7 +176,7 @@ Partial Friend NotInheritable Class ImportForm
 							If buf <> "" Then
 								If mode = 0 Then
 									If k = 0 Then
-										Rows(_rowCount).ColumnName = buf
+										Rows(_rowCount).Name = buf
 										j = 4
 									ElseIf k = 4 Then
 										If IsNumeric(buf) Then
@@ -285,7 +285,7 @@ Partial Friend NotInheritable Class ImportForm
 		End If
 	End Sub
 	
-	Private Sub EncodingComboChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub EncodingComboChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Combo_Encoding.SelectedIndexChanged
 		If SourceFile.NeedsEncoding Then
 			Dim selectedText As String = CType(Combo_Encoding, ComboBox).SelectedItem.ToString()
 			SourceFile.UseCustomEncoding = InStr(selectedText, StringTable.GetString(63752)) = 0

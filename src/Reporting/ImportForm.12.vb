@@ -141,16 +141,16 @@ Partial Friend NotInheritable Class ImportForm
                             If k <= nTemp Then
                                 'Added to handle blanks
                                 Call ValueFormatter.TrimText(sNames(k), StringTable.GetString(428182))
-                                Rows(n).VarName = Trim(sNames(k))
+                                Rows(n).Name = Trim(sNames(k))
                             Else
-                                Rows(n).VarName = StringTable.GetString(2586) & n    'Give this variable a name
+                                Rows(n).Name = StringTable.GetString(2586) & n    'Give this variable a name
                             End If
                         Next
                     Next
                 Else
                     ' With no name row, every column gets a numbered name.
                     For j = 1 To _varCount
-                        Rows(j).VarName = StringTable.GetString(2586) & j
+                        Rows(j).Name = StringTable.GetString(2586) & j
                     Next
                 End If
             Else

@@ -288,7 +288,7 @@ Partial Friend NotInheritable Class ImportForm
             ' With no names row, names are generated from a fixed prefix and the field number.
             If (SourceFile.VarNamesRow = 0) Then
                 For i = 1 To _varCount
-                    Rows(i).FieldPrompt = StringTable.GetString(2586) & CStr(i)
+                    Rows(i).Name = StringTable.GetString(2586) & CStr(i)
                 Next i
             Else
                 fieldNum = 0
@@ -298,7 +298,7 @@ Partial Friend NotInheritable Class ImportForm
                     _reader.LineInput(spec)
                     For r = 1 To ValuesPerLine(j) 'number of fields on a line
                         fieldNum = fieldNum + 1
-                        Rows(fieldNum).FieldPrompt = Trim(Mid(spec, FieldStarts(j, r), FieldLengths(j, r)))
+                        Rows(fieldNum).Name = Trim(Mid(spec, FieldStarts(j, r), FieldLengths(j, r)))
                     Next
                 Next
             End If

@@ -220,7 +220,7 @@ Partial Friend NotInheritable Class ImportForm
                         ElseIf bTen Then
                             sv.Columns(i - 1).Tag &= DataTypes.DataKind.[Boolean]
                         Else
-                            sv.Columns(i - 1).Tag &= MapDataType(Rows(i).CellType)
+                            sv.Columns(i - 1).Tag &= MapDataType(Rows(i).DataType)
                         End If
 
                     End If

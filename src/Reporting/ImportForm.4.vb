@@ -12,7 +12,7 @@ Partial Friend NotInheritable Class ImportForm
     ''' Every wizard button is routed here by its Name. Navigation buttons move CurrentStep and then
     ''' fall through to redraw that step; the other buttons act and exit early.
     ''' </summary>
-    Private Sub HandleButtonClick(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub HandleButtonClick(ByVal sender As Object, ByVal e As EventArgs) Handles ResetButton.Click, ApplyButton.Click, CancelButton.Click, HelpButton.Click, SaveButton.Click, FixedUpdateBtn.Click, TablesUpdateBtn.Click
         Dim i As Integer
         Dim msg As String
         Dim col As Integer
@@ -283,7 +283,7 @@ Partial Friend NotInheritable Class ImportForm
         End Select
     End Sub
 
-    Private Sub OnRowSettingsChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnRowSettingsChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ChoiceBox.TextChanged, SecondChoiceBox.TextChanged
         ' Row settings are stored on SourceFile right away. The preview is only marked stale when
         ' the file has a header row.
         SourceFile.LinesPerObs = CInt(MathHelper.ParseValue(ChoiceBox.Text, 1))
@@ -297,14 +297,14 @@ Partial Friend NotInheritable Class ImportForm
     ''' <summary>
     ''' The flag is raised only for the duration of these two calls and is cleared afterwards.
     ''' </summary>
-    Private Sub OnSelectionChanged(ByVal sender As Object, ByVal e As SelectionChangedEventArgs)
+    Private Sub OnSelectionChanged(ByVal sender As Object, ByVal e As SelectionChangedEventArgs) Handles FPSPreview.SelectionChanged
         _isDelimited = True
         Me.OnActiveColumnChanged(e.Range.Column)
         Me.OnColumnSelectionChanged(e.Range.Column)
         _isDelimited = False
     End Sub
 
-    Private Sub OnEditorNotify(ByVal sender As Object, ByVal e As EditorNotifyEventArgs)
+    Private Sub OnEditorNotify(ByVal sender As Object, ByVal e As EditorNotifyEventArgs) Handles FPSPreview.EditChange
         If _hasHeaderRow Then
             ' Only edits in the first two sheet rows, which hold the column settings, are handled
             ' here.
@@ -312,9 +312,9 @@ Partial Friend NotInheritable Class ImportForm
                 If TypeOf e.EditingControl Is FpCombo Then
                     Dim index As Integer = DirectCast(e.EditingControl, FpCombo).SelectedIndex
                     ' The combo's SelectedIndex is cast directly to DataKind, so the combo items
-                    ' must stay in enum order. e.Column is 0-based, UpdateColumn takes a 1-based
+                    ' must stay in enum order. e.Column is 0-based, Show_Hide2 takes a 1-based
                     ' column, and the column's current include flag is kept.
-                    Me.UpdateColumn(e.Column + 1, CellWriter.IsIncluded(CStr(FPSPreview_Sheet1.Columns(e.Column).Tag)), CType(index, DataTypes.DataKind), True)
+                    Me.Show_Hide2(e.Column + 1, CellWriter.IsIncluded(CStr(FPSPreview_Sheet1.Columns(e.Column).Tag)), CType(index, DataTypes.DataKind), True)
                 End If
             End If
         End If

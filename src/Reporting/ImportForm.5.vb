@@ -2,22 +2,22 @@ Namespace Reporting
 Partial Friend NotInheritable Class ImportForm
     Inherits Form
 
-    Private Sub OnEditorNotify2(ByVal sender As Object, ByVal e As FarPoint.Win.Spread.EditorNotifyEventArgs)
+    Private Sub OnEditorNotify2(ByVal sender As Object, ByVal e As FarPoint.Win.Spread.EditorNotifyEventArgs) Handles FPSPreview.EditChange
 
         If _hasHeaderRow Then
             ' Only checkbox edits in the top two rows toggle a column's import state.
             If e.Row <= 1 Then
                 If TypeOf e.EditingControl Is FarPoint.Win.FpCheckBox Then
                     Dim checkedValue As Boolean = CType(e.EditingControl, FarPoint.Win.FpCheckBox).Checked
-                    ' Sheet columns are 0-based but SetColumnImport takes a 1-based column, hence
+                    ' Sheet columns are 0-based but Show_Hide2 takes a 1-based column, hence
                     ' the +1.
-                    SetColumnImport(e.Column + 1, checkedValue, CellWriter.GetColumnKind(CStr(FPSPreview_Sheet1.Columns(e.Column).Tag)), True)
+                    Show_Hide2(e.Column + 1, checkedValue, CellWriter.GetColumnKind(CStr(FPSPreview_Sheet1.Columns(e.Column).Tag)), True)
                 End If
             End If
         End If
 
     End Sub
-    Private Sub ApplyColumnVisibility(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub ApplyColumnVisibility(ByVal sender As Object, ByVal e As EventArgs) Handles CheckBox_HideNonImportCols.CheckedChanged
         Dim i As Integer
         Dim sheet As FarPoint.Win.Spread.SheetView = FPSPreview_Sheet1
         For i = 1 To sheet.ColumnCount
@@ -27,7 +27,7 @@ Partial Friend NotInheritable Class ImportForm
             End If
         Next i
     End Sub
-    Private Sub OnSelectionCheckClick(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnSelectionCheckClick(ByVal sender As Object, ByVal e As EventArgs) Handles Button_ImportSelection.Click, Button_DoNotImportSelection.Click
         Dim i As Integer
         Dim firstColumn As Integer
         Dim importSelected As Boolean
@@ -43,18 +43,18 @@ Partial Friend NotInheritable Class ImportForm
                 lastColumn = firstColumn + .Models.Selection(i - 1).ColumnCount - 1
                 For j As Integer = firstColumn To lastColumn
                     ' The +1 converts the 0-based sheet column to the 1-based column
-                    ' SetColumnImport expects.
-                    SetColumnImport(j + 1, importSelected, CellWriter.GetColumnKind(CStr(.Columns(j).Tag)), True)
+                    ' Show_Hide2 expects.
+                    Show_Hide2(j + 1, importSelected, CellWriter.GetColumnKind(CStr(.Columns(j).Tag)), True)
                 Next
             Next i
         End With
     End Sub
-    Private Sub OnSelectAllClick(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnSelectAllClick(ByVal sender As Object, ByVal e As EventArgs) Handles Button_SelectAllCols.Click
         With FPSPreview_Sheet1
             .Models.Selection.ClearSelection() : .Models.Selection.AddSelection(0, 0, .RowCount, .ColumnCount)
         End With
     End Sub
-    Private Sub OnRadioClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OnRadioClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles SecondInputBox.TextChanged
 
         ' If OptionOne is already checked, the delimiter from SecondInputBox is applied again;
         ' otherwise OptionOne is checked instead.
@@ -66,7 +66,7 @@ Partial Friend NotInheritable Class ImportForm
 
     End Sub
 
-    Private Sub OnDelimiterChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OnDelimiterChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles OptionOne.CheckedChanged, OptionTwo.CheckedChanged, OptionThree.CheckedChanged, OptionFour.CheckedChanged, OptionFive.CheckedChanged, OptionSix.CheckedChanged
 
         If _hasHeaderRow Then
             ' Only the newly checked button sets the delimiter; an unchecked sender changes
@@ -93,10 +93,10 @@ Partial Friend NotInheritable Class ImportForm
             End If
         End If
     End Sub
-    Private Sub OnRefreshClick(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnRefreshClick(ByVal sender As Object, ByVal e As EventArgs) Handles DocumentBox.VScroll
         LogoPicture.Invalidate()
     End Sub
-    Private Sub OnFileTypeChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnFileTypeChanged(ByVal sender As Object, ByVal e As EventArgs) Handles OptionSeven.CheckedChanged, RB_FixedWidth.CheckedChanged
         ' Any choice other than OptionSeven means fixed width.
         If CType(OptionSeven, RadioButton).Checked Then
             SourceFile.Type = DataTypes._FileList.ASCII_Delimited
@@ -105,7 +105,7 @@ Partial Friend NotInheritable Class ImportForm
         End If
         IsDirty = True
     End Sub
-    Private Sub OnFixedFormatTextChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnFixedFormatTextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles InputBox.TextChanged
         ' The update button is enabled only while the text, uppercased, differs from
         ' _encodingName. The text is still stored in SourceFile either way.
         If UCase(CType(InputBox, TextBox).Text) <> _encodingName Then
@@ -117,7 +117,7 @@ Partial Friend NotInheritable Class ImportForm
         End If
         SourceFile.FixedTextFileFormat = CType(InputBox, TextBox).Text
     End Sub
-    Private Sub OnTableSelectionChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnTableSelectionChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ItemList.SelectedIndexChanged
         Dim i As Integer
         Dim selectedIndex As Integer
         ' Table changes mark the form dirty only when _hasHeaderRow is set, but the imported table

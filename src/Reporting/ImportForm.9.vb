@@ -77,17 +77,17 @@ Partial Friend NotInheritable Class ImportForm
 
 					j += 1
 					If clen > 0 Then
-						Rows(j).cname = Trim(Strings.Left(cname, clen))
+						Rows(j).Name = Trim(Strings.Left(cname, clen))
 						' A default name numbered within this sheet is renumbered to its overall
 						' position, e.g. column 1 becomes number 4. Any other name sets
 						' SkipHeaderRow.
-						If UCase(Rows(j).cname) = StringTable.GetString(2586) & CStr(i) Then
-							Rows(j).cname = StringTable.GetString(2586) & CStr(j)
+						If UCase(Rows(j).Name) = StringTable.GetString(2586) & CStr(i) Then
+							Rows(j).Name = StringTable.GetString(2586) & CStr(j)
 						Else
 							SkipHeaderRow = True
 						End If
 					Else
-						Rows(j).cname = StringTable.GetString(2586) & CStr(j)
+						Rows(j).Name = StringTable.GetString(2586) & CStr(j)
 					End If
 
 					ReDim dr(32000)
@@ -96,9 +96,9 @@ Partial Friend NotInheritable Class ImportForm
 					If clen > 0 Then
 						cstring = FileApi.cGBS(dr)
 						cstring = StringSplitter.cEvalGeneralEngineReturnMessage(cstring)
-						Rows(j).clabel = Trim(Strings.Left(cstring, clen))
+						Rows(j).Description = Trim(Strings.Left(cstring, clen))
 					Else
-						Rows(j).clabel = ""
+						Rows(j).Description = ""
 					End If
 
 				Next i

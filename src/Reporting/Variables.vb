@@ -32,16 +32,10 @@ Partial Friend NotInheritable Class Variables
     ''' One column of a file being imported.
     ''' </summary>
     <Serializable()> Public Structure ColumnDefinition
-        Dim CellType As DataTypes.VariableKind
-        Dim clabel As String
-        Dim cname As String
-        Dim ColumnName As String
         Dim DataType As DataTypes.VariableKind
         Dim Description As String
-        Dim FieldPrompt As String
         Dim Format As String
         Dim Name As String
-        Dim VarName As String
     End Structure
 
     ''' <summary>

@@ -442,6 +442,12 @@ Namespace FarPoint.Win.Spread
 
         Public Sub EndInit() Implements ISupportInitialize.EndInit
         End Sub
+
+        Public Sub SuspendLayout()
+        End Sub
+
+        Public Sub ResumeLayout()
+        End Sub
     End Class
 
 End Namespace
