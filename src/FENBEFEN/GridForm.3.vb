@@ -51,6 +51,25 @@ Partial Public Class GridForm
         End Get
     End Property
 
+    ''' <summary>
+    ''' Where the value-label text of a variable takes its labels from: a list (name gets the
+    ''' list's name), a file (its name) or the text itself (name gets the text), as the import
+    ''' writes them.
+    ''' </summary>
+    Friend Function ResolveValueLabel(ByVal text As String, ByRef name As String) As ImportModels.ValueLabelSource
+        Dim body As String = Trim(text)
+        If body.EndsWith(StringTable.GetString(36888)) Then body = Strings.Left(body, Len(body) - Len(StringTable.GetString(36888)))
+        If body.StartsWith(StringTable.GetString(427778)) Then
+            name = Mid(body, Len(StringTable.GetString(427778)) + 1)
+            Return ImportModels.ValueLabelSource.List
+        ElseIf body.StartsWith(StringTable.GetString(476995)) Then
+            name = Mid(body, Len(StringTable.GetString(476995)) + 1)
+            Return ImportModels.ValueLabelSource.File
+        End If
+        name = Trim(text)
+        Return ImportModels.ValueLabelSource.Inline
+    End Function
+
     ''' <summary>Shows the filter state above the sheet again.</summary>
     Friend Sub DisplayStatus()
         FilterEngine.UpdateFilterButton()

@@ -110,5 +110,9 @@ Partial Friend NotInheritable Class DocumentWindows
         Return MainForm
     End Function
 
+    Public Function GetLabelResolver() As FENBEFEN.GridForm
+        Return MainForm
+    End Function
+
 End Class
 End Namespace

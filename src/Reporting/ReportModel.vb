@@ -306,6 +306,15 @@ Partial Module ReportModel
         Public Function ReadBoolean() As Boolean
             Return Boolean.Parse(ReadString())
         End Function
+
+        ''' <summary>True when no line is left to read.</summary>
+        Public Function AtEnd() As Boolean
+            Return _reader.Peek() = -1
+        End Function
+
+        Public Function ReadLine() As String
+            Return ReadString()
+        End Function
     End Class
 
     ''' <summary>
