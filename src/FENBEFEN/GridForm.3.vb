@@ -220,20 +220,21 @@ Partial Public Class GridForm
         End Using
     End Sub
 
-    ''' <summary>Reads a delimited text file (comma separated for .csv) through the import dialog.</summary>
+    ''' <summary>Reads a delimited text file (comma separated for .csv) or an Excel workbook through the import dialog.</summary>
     Private Sub OnImportClick(ByVal sender As Object, ByVal e As EventArgs) Handles Menu_File_Import.Click
-        Using dialog As New OpenFileDialog With {.Filter = "Text files (*.csv;*.txt)|*.csv;*.txt|All files (*.*)|*.*"}
+        Using dialog As New OpenFileDialog With {.Filter = "Text files (*.csv;*.txt)|*.csv;*.txt|Excel workbooks (*.xls;*.xlsx)|*.xls;*.xlsx|All files (*.*)|*.*"}
             If dialog.ShowDialog(Me) <> DialogResult.OK Then Return
             Dim source As New Variables.FileInfoType
             ReDim source.Name(6)
             source.Name(0) = dialog.FileName
             source.Name(3) = IO.Path.GetFileName(dialog.FileName)
             source.Name(6) = source.Name(3)
-            If IO.Path.GetExtension(dialog.FileName).ToLowerInvariant() = ".csv" Then
-                source.Type = DataTypes._FileList.ASCII_CSV
-            Else
-                source.Type = DataTypes._FileList.ASCII_Delimited
-            End If
+            Select Case IO.Path.GetExtension(dialog.FileName).ToLowerInvariant()
+                Case ".csv" : source.Type = DataTypes._FileList.ASCII_CSV
+                Case ".xls" : source.Type = DataTypes._FileList.Excel_XLS : source.HasSheets = True
+                Case ".xlsx" : source.Type = DataTypes._FileList.Excel_XLSX : source.HasSheets = True
+                Case Else : source.Type = DataTypes._FileList.ASCII_Delimited
+            End Select
             Using importer As New ImportForm(source)
                 If Not importer.HasError Then importer.ShowDialog(Me)
             End Using
