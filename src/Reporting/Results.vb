@@ -16,6 +16,8 @@ Partial Friend NotInheritable Class Results
         Dim GSDesign As Integer
         Dim GSDirection As Integer
         Dim GSPlotType As Integer
+        ''' <summary>Whether overlapping efficacy and futility bounds are kept as solved.</summary>
+        Dim KeepOverlapped As Integer
         Dim LineUpDown() As Integer
         Dim OrigLabel() As String
 
@@ -87,7 +89,7 @@ Partial Friend NotInheritable Class Results
         Dim NumRows As Integer
         Dim NumSubjects As Integer
         Dim NumVars1 As Integer
-        Dim WmfName1 As String
+        Dim WmfName1() As String
         Dim X As GSMoments
         Dim Y As GSMoments
         Dim ZCIAlpha As Double
