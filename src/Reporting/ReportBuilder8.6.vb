@@ -314,9 +314,9 @@ Partial Friend NotInheritable Class ReportBuilder8
                         If _currentRow.RStudent <> -1.7E+308 Then
                             If Math.Abs(_currentRow.RStudent) > 2 Then _rowValues2(7) = StringTable.GetString(946729) & _rowValues2(7)
                         End If
-                        ' This overload takes eight cells. Columns 2 and 3 are written with no
+                        ' This overload takes eight cells. Columns 2 and 3 are written with kind 0
                         ' line style, and the others use Dbl.
-                        ReportPrinter.WriteRow((_rowValues2(1)), _regression.Dbl, (_rowValues2(2)), LineStyle.None, (_rowValues2(3)), LineStyle.None, (_rowValues2(4)), _regression.Dbl, (_rowValues2(5)), _regression.Dbl, (_rowValues2(6)), _regression.Dbl, (_rowValues2(7)), _regression.Dbl, (_rowValues2(8)), _regression.Dbl, _document)
+                        ReportPrinter.WriteRow((_rowValues2(1)), _regression.Dbl, (_rowValues2(2)), 0, (_rowValues2(3)), 0, (_rowValues2(4)), _regression.Dbl, (_rowValues2(5)), _regression.Dbl, (_rowValues2(6)), _regression.Dbl, (_rowValues2(7)), _regression.Dbl, (_rowValues2(8)), _regression.Dbl, _document)
                     End If
                 Case 7
                     If _regression.AllRows = 1 Or Math.Abs(_currentRow.RStudent) > 2 And _currentRow.RStudent <> -1.7E+308 Then
@@ -356,7 +356,7 @@ Partial Friend NotInheritable Class ReportBuilder8
 
                         End If
 
-                        ReportPrinter.WriteRow((_rowValues2(1)), _regression.Dbl, (_rowValues2(2)), LineStyle.None, (_rowValues2(3)), LineStyle.None, (_rowValues2(4)), _regression.Dbl, (_rowValues2(5)), _regression.Dbl, (_rowValues2(6)), _regression.Dbl, (_rowValues2(7)), _regression.Dbl, (_rowValues2(8)), _regression.Dbl, _document)
+                        ReportPrinter.WriteRow((_rowValues2(1)), _regression.Dbl, (_rowValues2(2)), 0, (_rowValues2(3)), 0, (_rowValues2(4)), _regression.Dbl, (_rowValues2(5)), _regression.Dbl, (_rowValues2(6)), _regression.Dbl, (_rowValues2(7)), _regression.Dbl, (_rowValues2(8)), _regression.Dbl, _document)
                     End If
                 Case 8
                     If _regression.AllRows = 1 Or Math.Abs(_currentRow.RStudent) > 2 And _currentRow.RStudent <> -1.7E+308 Then
@@ -386,7 +386,7 @@ Partial Friend NotInheritable Class ReportBuilder8
                             If Math.Abs(_currentRow.RStudent) > 2 Then _rowValues2(3) = StringTable.GetString(946729) & _rowValues2(3)
                         End If
 
-                        ReportPrinter.WriteRow((_rowValues2(1)), _regression.Dbl, (_rowValues2(2)), LineStyle.None, (_rowValues2(3)), LineStyle.None, (_rowValues2(4)), _regression.Dbl, (_rowValues2(5)), _regression.Dbl, (_rowValues2(6)), _regression.Dbl, (_rowValues2(7)), _regression.Dbl, (_rowValues2(8)), _regression.Dbl, _document)
+                        ReportPrinter.WriteRow((_rowValues2(1)), _regression.Dbl, (_rowValues2(2)), 0, (_rowValues2(3)), 0, (_rowValues2(4)), _regression.Dbl, (_rowValues2(5)), _regression.Dbl, (_rowValues2(6)), _regression.Dbl, (_rowValues2(7)), _regression.Dbl, (_rowValues2(8)), _regression.Dbl, _document)
                     End If
                 Case 9
                     If _regression.AllRows = 1 Or _currentRow.YV = -1.7E+308 Then

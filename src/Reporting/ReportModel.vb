@@ -306,6 +306,27 @@ Partial Module ReportModel
         Public Function ReadBoolean() As Boolean
             Return Boolean.Parse(ReadString())
         End Function
+
+        ' Whole records (such as a subject's data), kept in the order written and read back from
+        ' the position Seek sets, as a scratch file of fixed records is.
+        Private ReadOnly _records As New List(Of Object)
+        Private _recordPosition As Integer
+
+        Public Sub WriteRecord(Of T)(ByVal record As T)
+            _records.Add(record)
+        End Sub
+
+        ''' <summary>Moves to record offset (counted from 0) from the start, the current record or the end.</summary>
+        Public Sub Seek(ByVal offset As Long, ByVal origin As IO.SeekOrigin)
+            _recordPosition = CInt(offset) + If(origin = IO.SeekOrigin.Current, _recordPosition, If(origin = IO.SeekOrigin.End, _records.Count, 0))
+        End Sub
+
+        ''' <summary>The record at the current position, which then moves on; past the last, record stays as it is.</summary>
+        Public Sub ReadRecord(Of T)(ByRef record As T)
+            If _recordPosition >= _records.Count Then Exit Sub
+            record = CType(_records(_recordPosition), T)
+            _recordPosition += 1
+        End Sub
     End Class
 
     ''' <summary>

@@ -624,7 +624,7 @@ Module RowPredictor
    Public Sub FitCochraneOrcutt(ByRef model As BootSettings.MRType, ByRef panel As PanelFrm)
       Dim j As Integer
       Dim prevRho As Double
-      Dim Y() As Double
+      Dim Y(,) As Double
 
       ReDim Y(model.NAX1, model.NumRows.Used)
 

@@ -247,6 +247,8 @@ Partial Module ScatterPlots
         Dim Color2 As Integer
         Dim GradientType As Integer
         Dim IsColorBar As Boolean
+        ''' <summary>Every color of a gradient of more than two colors or of a color bar.</summary>
+        Dim Colors() As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
             Dim cloned As FillStructure = Me
@@ -275,6 +277,23 @@ Partial Module ScatterPlots
             Color2 = argb2
             CenterFlag = centered
             IsColorBar = False
+        End Sub
+
+        Friend Sub Initialize(ByVal solid As System.Drawing.Color)
+            Initialize(solid.ToArgb())
+        End Sub
+
+        ''' <summary>A linear gradient through two or more colors, the first and last in Color and Color2.</summary>
+        Friend Sub Initialize(ByVal argb As Integer, ByVal argb2 As Integer, ByVal ParamArray moreArgb() As Integer)
+            Initialize(0, 0.0F, 50.0F, 50.0F, argb, If(moreArgb.Length > 0, moreArgb(moreArgb.Length - 1), argb2))
+            Colors = {argb, argb2}.Concat(moreArgb).ToArray()
+        End Sub
+
+        ''' <summary>A color bar: bands of the given colors, in order, at the given angle.</summary>
+        Friend Sub Initialize(ByVal barAngle As Single, ByVal ParamArray bandArgb() As Integer)
+            Initialize(0, barAngle, 50.0F, 50.0F, bandArgb(0), bandArgb(bandArgb.Length - 1))
+            Colors = bandArgb
+            IsColorBar = True
         End Sub
     End Structure
 

@@ -1034,13 +1034,13 @@ Module SeriesBuilder
                     Next K2M2
 
                     ' State still holds the previous value here, so this compares old with new.
-                    ' The panel row is flagged when K2 becomes hidden or comes back from hidden.
-                    ' Rows are numbered one above PanelIndex. This test must stay ahead of the
+                    ' The control's tab is marked to be laid out again when K2 becomes hidden or comes back
+                    ' from hidden. Tabs are numbered one above PanelIndex. This test must stay ahead of the
                     ' assignment below.
                     If Stor3 = -1 Then
-                        Frm.Model.Rows(StorNum(K2).PanelIndex + 1).Changed = True
+                        Frm.Model.CellStyles(StorNum(K2).PanelIndex + 1).IsRequired = True
                     ElseIf Stor3 = 1 And StorNum(K2).State = -1 Then
-                        Frm.Model.Rows(StorNum(K2).PanelIndex + 1).Changed = True
+                        Frm.Model.CellStyles(StorNum(K2).PanelIndex + 1).IsRequired = True
                     End If
 
                     StorNum(K2).State = Stor3
