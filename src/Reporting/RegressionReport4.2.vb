@@ -25,7 +25,7 @@ Partial Friend Class RegressionReport4
 		RegressionMethods.AllocateArrays(_regression)
 		RegressionMethods.AllocateArrays(RegressionResult)
 		
-		ReDim ObservationRecord.RowValues(1)
+		ReDim CurrentRow.Sums(1)
 		ReDim _sectionLists(1)
 		
 		ReDim ColumnHeaders(5)
