@@ -161,7 +161,7 @@ Partial Friend NotInheritable Class ReportBuilder9
         Indices09(1) = Number89
 
 
-        TableBuilder.BuildLabelTable(CurrentItem.FactorCount, Number89, CurrentItem.CellCount, Number88, Grid03, Grid02, Indices09, Indices18, _factors)
+        TableBuilder.BuildLabelTable(CurrentItem.FactorCount, Number89, CurrentItem.TermCount, Number88, Grid03, Grid02, Indices09, Indices18, _factors)
 
 
         Number87 = 0
