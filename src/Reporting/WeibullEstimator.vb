@@ -104,7 +104,7 @@ Module WeibullEstimator
                     ' update because each row's incidence uses survival just before its own
                     ' deaths.
                     survival = survival * (1 - (.Deaths / .AtRisk))
-                    .Survival = survival
+                    .KMSurvival = survival
                     priorSurvival = survival
 
                     ReDim .CumulativeIncidence(causeCount)
