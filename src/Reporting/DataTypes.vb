@@ -2,10 +2,11 @@ Namespace Reporting
 Partial Module DataTypes
 
     ''' <summary>
-    ''' The separator between the parts of a model term or value list (kept in saved templates), and
-    ''' the one between the conditions of a filter statement.
+    ''' The list separator (the comma that value lists, saved templates and comma-delimited files
+    ''' use; commas and semicolons typed in a list are turned into it), and the separator between
+    ''' the conditions of a filter statement.
     ''' </summary>
-    Public Const InteractionSymbol As String = "*"
+    Public Const InteractionSymbol As String = ","
     Public Const TermSeparator As String = ";"
 
     ''' <summary>
