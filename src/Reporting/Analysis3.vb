@@ -159,7 +159,6 @@ Partial Module Analysis3
         Dim VarCol As Integer
         Dim W1N As Integer
         Dim W2N As Integer
-        Dim Work As CategoryModels.MdlModelType
         Dim X1 As Factors.FactorType
         Dim X2 As Factors.FactorType
         Dim X2BetaN As Integer
@@ -383,7 +382,6 @@ Partial Module Analysis3
         Dim Row As Integer
         Dim X() As Double
         Dim Y As Double
-        Dim YValues() As Double
     End Structure
 
     <Serializable()> Structure MxM_SDataType

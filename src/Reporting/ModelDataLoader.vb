@@ -7,15 +7,15 @@ Partial Module ModelDataLoader
 		Dim Temp As String
 		Dim g As Integer, g2 As Integer
 
-		If PW.Work.COV.NumCovVars = 0 Then
+		If PW.Fit.COV.NumCovVars = 0 Then
 			FormatCovariateRow = ""
 			Exit Function
 		Else ' Covariates
 			line = ResourceStrings.GetText(902923)
-	For g = 1 To PW.Work.COV.NumCovVars
+	For g = 1 To PW.Fit.COV.NumCovVars
 	' CovVarId maps covariate position g to that variable's index in Vars.
-	g2 = PW.Work.COV.CovVarId(g)
-	line2 = PW.Work.Vars(g2).VarName & ResourceStrings.GetText(231553) & NumberFormatter.FormatValue(PW.Work.COV.Value(r, g), PW.Fmt(8))
+	g2 = PW.Fit.COV.CovVarId(g)
+	line2 = PW.Fit.Vars(g2).VarName & ResourceStrings.GetText(231553) & NumberFormatter.FormatValue(PW.Fit.COV.Value(r, g), PW.Fmt(8))
 	Temp = line2
 	' Only the first entry skips the separator, so separators fall between covariates and never
 	' lead the list.

@@ -91,9 +91,9 @@ Module PieChartRenderer
                         End With
                     Next
 
-                    ArraySorter.SortVals(Limits.NumPointsPerGroup, Xvals)
+                    ArraySorter.Sort(Limits.NumPointsPerGroup, Xvals)
 
-                    ArraySorter.SortVals(Limits.NumPointsPerGroup, Yvals)
+                    ArraySorter.Sort(Limits.NumPointsPerGroup, Yvals)
 
                     For PointNum = 1 To Limits.NumPointsPerGroup
                         With PieIn.XYData(PointNum + StartIndex - 1)

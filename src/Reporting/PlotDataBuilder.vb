@@ -162,7 +162,7 @@ Module PlotDataBuilder
                 For comboNo = firstCombo To lastCombo
                     If analysis.Fit.Terms(termNo).V.NumContinuousVars = 0 And analysis.Fit.Terms(termNo).V.NumClassVars = numClassVars Then
                         If analysis.Fit.COV.NumCombos > 0 Then
-							valueList = LevelNames.GetComboLabel(comboNo, analysis)
+							valueList = ModelDataLoader.FormatCovariateRow(comboNo, analysis)
                             ' Drops the first 12 characters of the combo label. The label must be
                             ' at least 12 characters long, or Right is given a negative length.
                             valueList = Right(valueList, Len(valueList) - 12)
@@ -446,8 +446,8 @@ Module PlotDataBuilder
                         .Subject = subjectNo
                     End If
                     .Group = .Grp1
-                    .Y = analysis.Rows(rowNo).YValues(0)
-                    .X = analysis.Rows(rowNo).X
+                    .Y = analysis.Rows(rowNo).X(0)
+                    .X = analysis.Rows(rowNo).Y
                     .F = 1
                     .W = 1
 				End With

@@ -322,8 +322,8 @@ Module PlotRenderer
         AxisSettings.XAxisTitle = XTitle
         AxisSettings.YAxisTitle = YTitle
         AxisSettings.PlotTitle = Title
-        PlotBuilder.SetupScatter(1, ScatterArray, SPIN, Setup, AxisSettings)
-        PlotBuilder.SetupScatter(1, ScatterArray, SPIN, Setup, AxisSettings)
+        PlotBuilder.SetupPlot(1, ScatterArray, SPIN, Setup, AxisSettings)
+        PlotBuilder.SetupPlot(1, ScatterArray, SPIN, Setup, AxisSettings)
         ' Heights are plotted negated, so the X axis runs from 0 down to -MaxHeight and the tree
         ' grows leftward from the labels.
         XMinVal = 0

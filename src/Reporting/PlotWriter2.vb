@@ -90,29 +90,8 @@ Module PlotWriter2
         Dim plot As ScatterPlots.ScatterPlotType
         Dim numRows As Integer = Math.Min(sp.NumRows, data.Length - 1)
         Dim numGroups As Integer = Math.Max(sp.NumGroups, 1)
-        plot.Meta.Initialize(0)
-        ReDim plot.Axis(3)
-        For slot As Integer = 0 To 3
-            AxisDrawer.InitializeAxis(slot, plot.Axis(slot))
-            plot.Axis(slot).Scale = 1
-            plot.Axis(slot).Ref.Active = If(slot = 0 OrElse slot = 3, 1, 0)
-            plot.Axis(slot).TickMajor.Defaults(plot.Axis(slot).Ref.Active, 1, 6, 0, Color.Black)
-            plot.Axis(slot).Line.Defaults(FENBEFEN.Enums._ObjectNumType.One, FENBEFEN.Enums._LineDirection.Horizontal, 1, Color.Black)
-            plot.Axis(slot).Ref.Format.Defaults(0)
-            plot.Axis(slot).Ref.MinPlot = Missing
-            plot.Axis(slot).Ref.MaxPlot = Missing
-        Next
-        plot.Labs.Reset()
-        plot.Labs.Title1(2).Text = sp.Labels.T
+        InitializePlot(plot, sp.Labels.T, sp.Labels.X, sp.Labels.Y)
         plot.Labs.Title2(2).Text = sp.Labels.T1
-        plot.Axis(3).Label.Text = sp.Labels.X
-        plot.Axis(0).Label.Text = sp.Labels.Y
-        plot.Axis(0).Label.Rotation(plot.Axis(0).Label.LayType) = 3
-        plot.PD.Reset()
-        plot.PD.DataWidth = 500
-        plot.PD.DataHeight = 400
-        plot.PD.Margin = {12, 30, 12, 12}
-        plot.Legend.Reset()
         plot.Legend.Active = 1
         plot.Legend.ActiveOnlyIfMultiGroups = 1
         plot.Legend.Position = 10
@@ -211,6 +190,35 @@ Module PlotWriter2
     ''' Draws the curve of a group across the X axis range, in 200 steps, leaving gaps where it is
     ''' missing or off the Y axis range.
     ''' </summary>
+    ''' <summary>
+    ''' A scatter plot before its data: four axes (0 left, 1 right, 2 top, 3 bottom) with tick
+    ''' labels on the left and bottom, the title and axis titles, the data area and an empty legend.
+    ''' </summary>
+    Friend Sub InitializePlot(ByRef plot As ScatterPlots.ScatterPlotType, ByVal title As String, ByVal xTitle As String, ByVal yTitle As String)
+        plot.Meta.Initialize(0)
+        ReDim plot.Axis(3)
+        For slot As Integer = 0 To 3
+            AxisDrawer.InitializeAxis(slot, plot.Axis(slot))
+            plot.Axis(slot).Scale = 1
+            plot.Axis(slot).Ref.Active = If(slot = 0 OrElse slot = 3, 1, 0)
+            plot.Axis(slot).TickMajor.Defaults(plot.Axis(slot).Ref.Active, 1, 6, 0, Color.Black)
+            plot.Axis(slot).Line.Defaults(FENBEFEN.Enums._ObjectNumType.One, FENBEFEN.Enums._LineDirection.Horizontal, 1, Color.Black)
+            plot.Axis(slot).Ref.Format.Defaults(0)
+            plot.Axis(slot).Ref.MinPlot = Missing
+            plot.Axis(slot).Ref.MaxPlot = Missing
+        Next
+        plot.Labs.Reset()
+        plot.Labs.Title1(2).Text = title
+        plot.Axis(3).Label.Text = xTitle
+        plot.Axis(0).Label.Text = yTitle
+        plot.Axis(0).Label.Rotation(plot.Axis(0).Label.LayType) = 3
+        plot.PD.Reset()
+        plot.PD.DataWidth = 500
+        plot.PD.DataHeight = 400
+        plot.PD.Margin = {12, 30, 12, 12}
+        plot.Legend.Reset()
+    End Sub
+
     Private Sub DrawCurve(ByVal group As Integer, ByVal curve As Func(Of Integer, Double, Double), ByVal xAxis As ScatterPlots.AxisParmsType, ByVal yAxis As ScatterPlots.AxisParmsType, ByVal lineColor As Color, ByRef g As Graphics)
         Dim points As New List(Of PointF)
         Using pen As New Pen(lineColor, 1.5F)

@@ -361,10 +361,10 @@ Module ProgressReporter
     End Function
 
     ''' <summary>
-    ''' Rounds a width or font size to two decimals.
+    ''' A width in inches as whole twips (1440 to the inch), the unit of the report's tab stops.
     ''' </summary>
     Public Function RoundValue(ByVal value As Double) As Single
-        Return CSng(Math.Round(value, 2))
+        Return CSng(Math.Round(value * 1440))
     End Function
 
     Public Function ConvertWidth(ByVal value As Double) As Single

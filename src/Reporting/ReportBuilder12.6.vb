@@ -20,7 +20,7 @@ Namespace Reporting
 
             ' Model types 11–13, and any value not listed, get no title line here. They also get
             ' no header rows below.
-            Select Case RegressionData.ModelType
+            Select Case _dataSet.ModelType
                 Case 1
                     Call ReportPrinter.WriteTitle2(StringTable.GetString(866611), 0, _report)
                 Case 2
@@ -36,13 +36,13 @@ Namespace Reporting
                 Case 7
                     Call ReportPrinter.WriteTitle2(StringTable.GetString(1109014), 0, _report)
                 Case 8
-                    ' For models 8–10 the title names the BatCol variable and the category of
+                    ' For models 8–10 the title names the response variable and the category of
                     ' Categories(0) selected by _sortOrder.
-                    Call ReportPrinter.WriteTitle2(StringTable.GetString(1109047) & RegressionData.ReportData.VariableLabels(RegressionData.BatCol) & StringTable.GetString(567839) & RegressionData.ReportData.Categories(0).C(_sortOrder), 0, _report)
+                    Call ReportPrinter.WriteTitle2(StringTable.GetString(1109047) & _dataSet.ReportData.VLab(_dataSet.ResponseIndex) & StringTable.GetString(567839) & _dataSet.ReportData.Cat(0).C(_sortOrder), 0, _report)
                 Case 9
-                    Call ReportPrinter.WriteTitle2(StringTable.GetString(1109086) & RegressionData.ReportData.VariableLabels(RegressionData.BatCol) & StringTable.GetString(567839) & RegressionData.ReportData.Categories(0).C(_sortOrder), 0, _report)
+                    Call ReportPrinter.WriteTitle2(StringTable.GetString(1109086) & _dataSet.ReportData.VLab(_dataSet.ResponseIndex) & StringTable.GetString(567839) & _dataSet.ReportData.Cat(0).C(_sortOrder), 0, _report)
                 Case 10
-                    Call ReportPrinter.WriteTitle2(StringTable.GetString(1109153) & RegressionData.ReportData.VariableLabels(RegressionData.BatCol) & StringTable.GetString(567839) & RegressionData.ReportData.Categories(0).C(_sortOrder), 0, _report)
+                    Call ReportPrinter.WriteTitle2(StringTable.GetString(1109153) & _dataSet.ReportData.VLab(_dataSet.ResponseIndex) & StringTable.GetString(567839) & _dataSet.ReportData.Cat(0).C(_sortOrder), 0, _report)
 
                 Case 14
                     Call ReportPrinter.WriteTitle2(StringTable.GetString(1109218), 0, _report)
@@ -55,23 +55,23 @@ Namespace Reporting
             ' Each layout pairs a ruler with a fixed cell count. _rulers(5) goes with six cells,
             ' _rulers(9) with seven and _rulers(10) with eight, so a change to the cell count
             ' needs the matching ruler.
-            Select Case RegressionData.ModelType
+            Select Case _dataSet.ModelType
                 Case 1, 2, 3
                     Call ReportPrinter.ApplyTabStops(_rulers(5), _report)
                     ' Slots 1–4 are filled only when GroupCount is 2. For any other count those
                     ' slots stay Nothing, so the header cells print empty.
                     _rawWeights = New Object(6) {}
-                    If RegressionData.GroupCount = 2 Then
-                        _rawWeights(1) = StringTable.GetString(416322) & RegressionData.UnPath & StringTable.GetString(29085)
-                        _rawWeights(2) = StringTable.GetString(416393) & RegressionData.UnPath & StringTable.GetString(29085)
+                    If _dataSet.GroupCount = 2 Then
+                        _rawWeights(1) = StringTable.GetString(416322) & _dataSet.ConfidenceText & StringTable.GetString(29085)
+                        _rawWeights(2) = StringTable.GetString(416393) & _dataSet.ConfidenceText & StringTable.GetString(29085)
                         _rawWeights(3) = StringTable.GetString(840363)
                         _rawWeights(4) = StringTable.GetString(823061)
                     End If
                     Call ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(844446), 0, _rawWeights(1), 0, _rawWeights(2), 0, _report)
                     ' The same value goes into both group columns. This row and the next repeat
                     ' one caption across the pair.
-                    Call ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(844446), 0, RegressionData.ReportData.VariableLabels(RegressionData.BatCol), 0, _rawWeights(3), 0, _rawWeights(3), 0, _report)
-                    Call ReportPrinter.Invoke(StringTable.GetString(553675), 0, RegressionData.ReportData.VariableLabels(RegressionData.BatCol), 0, RegressionData.ReportData.VariableLabels(RegressionData.BatCol), 0, StringTable.GetString(351974), 0, _rawWeights(4), 0, _rawWeights(4), 0, _report)
+                    Call ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(844446), 0, _dataSet.ReportData.VLab(_dataSet.ResponseIndex), 0, _rawWeights(3), 0, _rawWeights(3), 0, _report)
+                    Call ReportPrinter.Invoke(StringTable.GetString(553675), 0, _dataSet.ReportData.VLab(_dataSet.ResponseIndex), 0, _dataSet.ReportData.VLab(_dataSet.ResponseIndex), 0, StringTable.GetString(351974), 0, _rawWeights(4), 0, _rawWeights(4), 0, _report)
 
                     Call ReportPrinter.ApplyFormatting(_report, 0, 0)
                 Case 4, 5, 6, 14, 15, 16
@@ -81,7 +81,7 @@ Namespace Reporting
                     ReDim _rawNotes(7), _rawLabels(7), _rawWeights(7), _rawCodes(7)
                     _rawCodes(1) = StringTable.GetString(553675)
                     _rawWeights(2) = StringTable.GetString(804620)
-                    _rawCodes(2) = RegressionData.ReportData.VariableLabels(RegressionData.BatCol)
+                    _rawCodes(2) = _dataSet.ReportData.VLab(_dataSet.ResponseIndex)
                     ' Starting at 2 puts the first category in column 3. With an upper bound of 7,
                     ' _burnInCount.._zoomLevel may span at most five values. For example, 1..5
                     ' fills columns 3..7, while a sixth value would index 8 and throw.
@@ -91,14 +91,14 @@ Namespace Reporting
                         _rawNotes(_replicateCount) = ""
                         ' This test is what separates models 4–6 from 14–16 within the shared
                         ' branch. The two groups differ only in the label and weight strings.
-                        If RegressionData.ModelType < 10 Then
+                        If _dataSet.ModelType < 10 Then
                             _rawLabels(_replicateCount) = StringTable.GetString(844446)
                             _rawWeights(_replicateCount) = StringTable.GetString(1109435)
                         Else
                             _rawLabels(_replicateCount) = StringTable.GetString(57007)
                             _rawWeights(_replicateCount) = StringTable.GetString(1113973)
                         End If
-                        _rawCodes(_replicateCount) = RegressionData.ReportData.Categories(0).C(_rowCount)
+                        _rawCodes(_replicateCount) = _dataSet.ReportData.Cat(0).C(_rowCount)
                     Next _rowCount
 
                     ' Rows go out in a fixed order: notes, labels, weights, codes. The first two
@@ -115,7 +115,7 @@ Namespace Reporting
                     ReDim _rawNotes(8), _rawLabels(8), _rawWeights(8), _rawCodes(8)
                     _rawCodes(1) = StringTable.GetString(553675)
                     _rawWeights(2) = StringTable.GetString(804620)
-                    _rawCodes(2) = RegressionData.ReportData.VariableLabels(RegressionData.BatCol)
+                    _rawCodes(2) = _dataSet.ReportData.VLab(_dataSet.ResponseIndex)
                     _rawWeights(3) = StringTable.GetString(803074)
                     _rawCodes(3) = StringTable.GetString(57007)
                     _rawWeights(5) = StringTable.GetString(950567)
@@ -130,7 +130,7 @@ Namespace Reporting
                     ReDim _rawNotes(8), _rawLabels(8), _rawWeights(8), _rawCodes(8)
                     _rawCodes(1) = StringTable.GetString(553675)
                     _rawWeights(2) = StringTable.GetString(804620)
-                    _rawCodes(2) = RegressionData.ReportData.VariableLabels(RegressionData.BatCol)
+                    _rawCodes(2) = _dataSet.ReportData.VLab(_dataSet.ResponseIndex)
                     ' Starting at 1 and stepping by 2 puts items in columns 3, 5 and 7. With an
                     ' upper bound of 8, the range _blockSize.._seriesCount may hold at most three
                     ' values, because a fourth would index 9 and raise IndexOutOfRangeException.
@@ -142,13 +142,13 @@ Namespace Reporting
                         _rawWeights(_replicateCount) = StringTable.GetString(1109475)
                         ' Labels of up to 10 characters are printed as they are. Longer labels are
                         ' replaced by a short generated code so the column stays narrow.
-                        If Len(RegressionData.ReportData.df(_subModel.ActiveIndex(_rowCount)).Label) <= 10 Then
-                            _rawCodes(_replicateCount) = RegressionData.ReportData.df(_subModel.ActiveIndex(_rowCount)).Label
+                        If Len(_dataSet.ReportData.df(_subModel.ActiveIndex(_rowCount)).Label) <= 10 Then
+                            _rawCodes(_replicateCount) = _dataSet.ReportData.df(_subModel.ActiveIndex(_rowCount)).Label
                         Else
                             ' The subtraction binds tighter than &, so the number is computed
                             ' first and then appended. For example, ActiveIndex 5 with Intercept 1
                             ' gives the prefix string followed by "4".
-                            _rawCodes(_replicateCount) = StringTable.GetString(2606) & _subModel.ActiveIndex(_rowCount) - RegressionData.ReportData.Intercept
+                            _rawCodes(_replicateCount) = StringTable.GetString(2606) & _subModel.ActiveIndex(_rowCount) - _dataSet.ReportData.Intercept
                         End If
                     Next _rowCount
                     Call ReportPrinter.WriteRow(_rawWeights(1), 0, _rawWeights(2), 0, _rawWeights(3), 0, _rawWeights(4), 0, _rawWeights(5), 0, _rawWeights(6), 0, _rawWeights(7), 0, _rawWeights(8), 0, _report)
@@ -162,7 +162,7 @@ Namespace Reporting
                     ReDim _rawLabels(8), _rawWeights(8), _rawCodes(8)
                     _rawCodes(1) = StringTable.GetString(553675)
                     _rawWeights(2) = StringTable.GetString(804620)
-                    _rawCodes(2) = RegressionData.ReportData.VariableLabels(RegressionData.BatCol)
+                    _rawCodes(2) = _dataSet.ReportData.VLab(_dataSet.ResponseIndex)
                     _rawWeights(3) = StringTable.GetString(863917)
                     _rawCodes(3) = StringTable.GetString(863924)
                     _rawLabels(5) = StringTable.GetString(1109488)
@@ -181,7 +181,7 @@ Namespace Reporting
                     ReDim _rawLabels(8), _rawWeights(8), _rawCodes(8)
                     _rawCodes(1) = StringTable.GetString(553675)
                     _rawWeights(2) = StringTable.GetString(804620)
-                    _rawCodes(2) = RegressionData.ReportData.VariableLabels(RegressionData.BatCol)
+                    _rawCodes(2) = _dataSet.ReportData.VLab(_dataSet.ResponseIndex)
                     _rawWeights(3) = StringTable.GetString(863917)
                     _rawCodes(3) = StringTable.GetString(863924)
                     _rawLabels(5) = StringTable.GetString(950567)

@@ -38,14 +38,14 @@ Namespace Reporting
             ReportPrinter.ApplyTabStops(_rulers(1), _headerType)
             ReportPrinter.ApplyFormatting(_headerType, 1, 1)
 
-            alphaText = StringTable.GetString(913744) & Format(AnalysisState2.Alpha, "") & StringTable.GetString(233983)
+            alphaText = StringTable.GetString(913744) & Format(_analysisData.Alpha, "") & StringTable.GetString(233983)
 
             ' The level coding decides which category is named first in the ratio description.
             ' When Lvl(1) is 2, C(2) leads and C(1) follows; otherwise the order is reversed.
-            If AnalysisState2.DataSet.Entries(1).Lvl(1) = 2 Then
-                solvingText = StringTable.GetString(961576) & AnalysisState2.DataSet.Entries(1).NameVars(1) & StringTable.GetString(231553) & ValueFormatter.Parens(CStr(AnalysisState2.DataSet.Cat(1).C(2)), False) & StringTable.GetString(961591) & AnalysisState2.DataSet.Entries(1).NameVars(1) & StringTable.GetString(231553) & ValueFormatter.Parens(CStr(AnalysisState2.DataSet.Cat(1).C(1)), False) & StringTable.GetString(36888)
+            If _analysisData.DataSet.df(1).Lvl(1) = 2 Then
+                solvingText = StringTable.GetString(961576) & _analysisData.DataSet.df(1).NameVars(1) & StringTable.GetString(231553) & ValueFormatter.Parens(CStr(_analysisData.DataSet.Cat(1).C(2)), False) & StringTable.GetString(961591) & _analysisData.DataSet.df(1).NameVars(1) & StringTable.GetString(231553) & ValueFormatter.Parens(CStr(_analysisData.DataSet.Cat(1).C(1)), False) & StringTable.GetString(36888)
             Else
-                solvingText = StringTable.GetString(961576) & AnalysisState2.DataSet.Entries(1).NameVars(1) & StringTable.GetString(231553) & ValueFormatter.Parens(CStr(AnalysisState2.DataSet.Cat(1).C(1)), False) & StringTable.GetString(961591) & AnalysisState2.DataSet.Entries(1).NameVars(1) & StringTable.GetString(231553) & ValueFormatter.Parens(CStr(AnalysisState2.DataSet.Cat(1).C(2)), False) & StringTable.GetString(36888)
+                solvingText = StringTable.GetString(961576) & _analysisData.DataSet.df(1).NameVars(1) & StringTable.GetString(231553) & ValueFormatter.Parens(CStr(_analysisData.DataSet.Cat(1).C(1)), False) & StringTable.GetString(961591) & _analysisData.DataSet.df(1).NameVars(1) & StringTable.GetString(231553) & ValueFormatter.Parens(CStr(_analysisData.DataSet.Cat(1).C(2)), False) & StringTable.GetString(36888)
             End If
 
             Select Case _tableRows
@@ -57,10 +57,10 @@ Namespace Reporting
                     ' line also needs at least one frequency, and the _chartItems(10) line needs
                     ' more than one group.
                     If _tableColumns <> 0 Then
-                        If AnalysisState2.FrequencyCount > 0 Then
+                        If _analysisData.NumCovariates > 0 Then
                             ReportPrinter.WriteCells(StringTable.GetString(961655) & Trim(CStr(_chartItems(9).ParagraphValues(0))), 0, _headerType)
                         End If
-                        If AnalysisState2.GroupCount > 1 Then
+                        If _analysisData.NumFactors > 1 Then
                             ReportPrinter.WriteCells(StringTable.GetString(961704) & Trim(CStr(_chartItems(10).ParagraphValues(0))), 0, _headerType)
                         End If
                     End If
@@ -81,10 +81,10 @@ Namespace Reporting
                     ReportPrinter.ApplyFormatting(_headerType, 0, 0)
                     ReportPrinter.WriteCells(StringTable.GetString(961614) & solvingText, 0, _headerType)
                     If _tableColumns <> 0 Then
-                        If AnalysisState2.FrequencyCount > 0 Then
+                        If _analysisData.NumCovariates > 0 Then
                             ReportPrinter.WriteCells(StringTable.GetString(961655) & Trim(CStr(_chartItems(9).ParagraphValues(0))), 0, _headerType)
                         End If
-                        If AnalysisState2.GroupCount > 1 Then
+                        If _analysisData.NumFactors > 1 Then
                             ReportPrinter.WriteCells(StringTable.GetString(961704) & Trim(CStr(_chartItems(10).ParagraphValues(0))), 0, _headerType)
                         End If
                     End If
@@ -105,10 +105,10 @@ Namespace Reporting
                     ReportPrinter.ApplyFormatting(_headerType, 0, 0)
                     ReportPrinter.WriteCells(StringTable.GetString(962507) & solvingText, 0, _headerType)
                     If _tableColumns <> 0 Then
-                        If AnalysisState2.FrequencyCount > 0 Then
+                        If _analysisData.NumCovariates > 0 Then
                             ReportPrinter.WriteCells(StringTable.GetString(961655) & Trim(CStr(_chartItems(9).ParagraphValues(0))), 0, _headerType)
                         End If
-                        If AnalysisState2.GroupCount > 1 Then
+                        If _analysisData.NumFactors > 1 Then
                             ReportPrinter.WriteCells(StringTable.GetString(961704) & Trim(CStr(_chartItems(10).ParagraphValues(0))), 0, _headerType)
                         End If
                     End If
@@ -212,7 +212,7 @@ Namespace Reporting
                     _rowValues(7) = ValueFormatter.FormatValue(_gammaValue, _formatStrings(5))
                     ' The rejection rule is a strict comparison. A p-value exactly equal to Alpha
                     ' gives the 199621 text, not the 199614 text.
-                    If _gammaValue < AnalysisState2.Alpha Then
+                    If _gammaValue < _analysisData.Alpha Then
                         _rowValues(8) = StringTable.GetString(199614)
                     Else
                         _rowValues(8) = StringTable.GetString(199621)
@@ -232,7 +232,7 @@ Namespace Reporting
                 End If
                 If _rhoValue <> -1.7E+308 Then
                     _rowValues(7) = ValueFormatter.FormatValue(_rhoValue, _formatStrings(5))
-                    If _rhoValue < AnalysisState2.Alpha Then
+                    If _rhoValue < _analysisData.Alpha Then
                         _rowValues(8) = StringTable.GetString(199614)
                     Else
                         _rowValues(8) = StringTable.GetString(199621)
@@ -252,7 +252,7 @@ Namespace Reporting
                 ' z-statistic cell is always left empty.
                 If Not (_gammaValue = -1.7E+308) And Not (_rhoValue = -1.7E+308) Then
                     _rowValues(7) = ValueFormatter.FormatValue(MathHelper.ComputeLength(_gammaValue, _rhoValue), _formatStrings(5))
-                    If MathHelper.ComputeLength(_gammaValue, _rhoValue) < AnalysisState2.Alpha Then
+                    If MathHelper.ComputeLength(_gammaValue, _rhoValue) < _analysisData.Alpha Then
                         _rowValues(8) = StringTable.GetString(199614)
                     Else
                         _rowValues(8) = StringTable.GetString(199621)
@@ -341,7 +341,7 @@ Namespace Reporting
                 End If
                 If _marginOfError <> -1.7E+308 Then
                     _rowValues(6) = ValueFormatter.FormatValue(_marginOfError, _formatStrings(5))
-                    If _marginOfError < AnalysisState2.Alpha Then
+                    If _marginOfError < _analysisData.Alpha Then
                         _rowValues(7) = StringTable.GetString(199614)
                     Else
                         _rowValues(7) = StringTable.GetString(199621)

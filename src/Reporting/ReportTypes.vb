@@ -22,21 +22,18 @@ Partial Module ReportTypes
         Public SecondaryLabel As String
         Public SheetName As String
         Public SizeLabel As String
-        Public Titleln1 As String
         Public VariableLabel As String
         Public X As String
         Public XAxisTitle As String
         Public XLab As String
         Public XLabel As String
         Public XName As String
-        Public XTitle As String
         Public XVarName As String
         Public Y As String
         Public YAxisTitle As String
         Public YLab As String
         Public YLabel As String
         Public YName As String
-        Public YTitle As String
     End Structure
 
     ''' <summary>

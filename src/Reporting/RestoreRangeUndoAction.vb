@@ -269,7 +269,7 @@ Friend NotInheritable Class RestoreRangeUndoAction : Inherits UndoAction
             ' With no saved file the restore is skipped, but undo still reports success.
             If savedDataFile <> "" Then
                 With ActiveDocument.Grid
-                    FilterFileUtilities.ReadRangeFromTempFile(.DataSheet, oldDataRange, savedDataFile, True)
+                    FilterFileUtilities.RestoreRangeFromTempFile(.DataSheet, oldDataRange, savedDataFile, True)
                 End With
             End If
         Else
@@ -282,7 +282,7 @@ Friend NotInheritable Class RestoreRangeUndoAction : Inherits UndoAction
             If namesRange.IsValidRange(ActiveDocument.Grid.VariableSheet, False) Then
                 If savedNamesFile <> "" Then
                     With ActiveDocument.Grid
-                        FilterFileUtilities.ReadRangeFromTempFile(.VariableSheet, namesRange, savedNamesFile, True)
+                        FilterFileUtilities.RestoreRangeFromTempFile(.VariableSheet, namesRange, savedNamesFile, True)
                     End With
                 End If
             Else
@@ -293,7 +293,7 @@ Friend NotInheritable Class RestoreRangeUndoAction : Inherits UndoAction
             If notesRange.IsValidRange(ActiveDocument.Grid.VariableSheet, False) Then
                 If savedNotesFile <> "" Then
                     With ActiveDocument.Grid
-                        FilterFileUtilities.ReadRangeFromTempFile(.VariableSheet, notesRange, savedNotesFile, True)
+                        FilterFileUtilities.RestoreRangeFromTempFile(.VariableSheet, notesRange, savedNotesFile, True)
                     End With
                 End If
             Else

@@ -19,9 +19,9 @@ Module ScatterPlotReport2
 		ReportSettings.PageMargins.RightEdge = 12000
 
 		Dim axisSettings As ReportTypes.AxisSettingsType
-		axisSettings.XTitle = xTitle
-		axisSettings.YTitle = yTitle
-		axisSettings.Titleln1 = title
+		axisSettings.XAxisTitle = xTitle
+		axisSettings.YAxisTitle = yTitle
+		axisSettings.PlotTitle = title
 		stage = 1
 		PlotBuilder.SetupPlot(stage, plots, plotIn, variables, axisSettings)
 

@@ -84,7 +84,7 @@ Friend NotInheritable Class UndoGroup
                     AppContext.ActiveDocument.ActiveGrid().GetSheetView.Models.Selection.AddSelection(.Row, .Column, .RowCount, .ColumnCount)
                 End If
 
-                FilterFileUtilities.SetRangeData(AppContext.ActiveDocument.ActiveGrid().GetSheetView, _undoRange, _restoreState, False)
+                FilterFileUtilities.RestoreRangeFromTempFile(AppContext.ActiveDocument.ActiveGrid().GetSheetView, _undoRange, _restoreState, False)
                 FilterEngine.TryNavigateToRow(.Row + 1, .Row + .RowCount, .Column + 1, .Column + .ColumnCount, False, True)
                 AppContext.ActiveDocument.ActiveGrid().IsUndoing = False
                 AppContext.ActiveDocument.ActiveGrid().GetSpr().Focus()
