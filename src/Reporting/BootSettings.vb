@@ -559,7 +559,7 @@ Partial Module BootSettings
         Public R75() As Double
         Public RobustLimit() As Double
         Public RType As Integer
-        Public WCut As Integer
+        Public WCut As Double
 
         Public Function Clone() As Object Implements ICloneable.Clone
             Dim copy As RobustType = Me

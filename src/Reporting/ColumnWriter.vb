@@ -210,8 +210,12 @@ Partial Module ColumnWriter
         SortCategories(count, values, refFlag, reference, order, rank)
     End Sub
 
-    ''' <summary>Puts the categories themselves in the order SortCategories found, as v's kind of data.</summary>
+    ''' <summary>
+    ''' Puts the categories themselves in the order SortCategories found, as v's kind of data;
+    ''' a caller that has not sorted them (order not yet set) gets them sorted here.
+    ''' </summary>
     Sub TabulateCategories(ByVal count As Integer, ByRef values() As Object, ByRef order() As Integer, ByRef rank() As Double, ByRef v As DataTypes.ValueType)
+        If order Is Nothing OrElse order.GetUpperBound(0) < count Then SortCategories(count, values, 0, Nothing, order, rank)
         Dim copy() As Object = CType(values.Clone(), Object())
         For k As Integer = 1 To count
             values(k) = ColumnWidthCalculator.ConvertValue(copy(order(k)), v.DataType)

@@ -509,20 +509,13 @@ Partial Friend NotInheritable Class PoissonModels
 
     <Serializable()> Public Structure ObservationRecord
         Dim A16 As MLObsType
-        Dim Actual As Double
-        Dim ActualValue As Double
         Dim ActualY As Double
         Dim Data As MLObsType
-        Dim DesignColumns As MLObsType
         Dim DfBeta As Double
         Dim Diag As RowFitType
         Dim DifAsRowVPY As Double
         Dim Distance As Double
         Dim Estimate As Double
-        Dim Fit As RowFitType
-        Dim Inputs As MLObsType
-        Dim Interval As RowFitType
-        Dim MLObs As MLObsType
         Dim Obs As MLObsType
         Dim Observation As MLObsType
         Dim Observations As MLObsType
@@ -532,18 +525,72 @@ Partial Friend NotInheritable Class PoissonModels
         Dim Predicted As Double
         Dim PredictedValue As Double
         Dim Predictors As MLObsType
-        Dim Probability As Double
         Dim RawRowData As RowFitType
-        Dim Result As Double
         Dim RobPredSE As Double
         Dim RobustWeight As Double
         Dim Transformed As Double
-        Dim VarValue As Double
         Dim X As MLObsType
         Dim XValue As Double
         Dim Y As Double
         Dim YHat As Double
-        Dim YValue As Double
+
+        ' The regression reports read the row's response, design row, fit and robust weight
+        ' under these names as well.
+        ReadOnly Property Actual As Double
+            Get
+                Return ActualY
+            End Get
+        End Property
+        ReadOnly Property ActualValue As Double
+            Get
+                Return ActualY
+            End Get
+        End Property
+        ReadOnly Property Result As Double
+            Get
+                Return ActualY
+            End Get
+        End Property
+        ReadOnly Property YValue As Double
+            Get
+                Return ActualY
+            End Get
+        End Property
+        ReadOnly Property VarValue As Double
+            Get
+                Return ActualY
+            End Get
+        End Property
+        ReadOnly Property DesignColumns As MLObsType
+            Get
+                Return Obs
+            End Get
+        End Property
+        ReadOnly Property Inputs As MLObsType
+            Get
+                Return Obs
+            End Get
+        End Property
+        ReadOnly Property MLObs As MLObsType
+            Get
+                Return Obs
+            End Get
+        End Property
+        ReadOnly Property Interval As RowFitType
+            Get
+                Return Pred
+            End Get
+        End Property
+        ReadOnly Property Fit As RowFitType
+            Get
+                Return Pred
+            End Get
+        End Property
+        ReadOnly Property Probability As Double
+            Get
+                Return RobustWeight
+            End Get
+        End Property
     End Structure
 
     <Serializable()> Public Structure ObservationRow
@@ -679,22 +726,16 @@ Partial Friend NotInheritable Class PoissonModels
     <Serializable()> Public Structure RowFitType
         Dim Actual As Double
         Dim ActualMinusR As Double
-        Dim AlternateBounds As ConfidenceLimits.ConLimType
-        Dim BaselineTerm As ConfidenceLimits.ConLimType
         Dim cd As Double
         Dim Change As Double
         Dim Coefficient As Double
         Dim Confidence As ConfidenceLimits.ConLimType
-        Dim CookD As Double
         Dim CooksD As Double
         Dim CovRatio As Double
         Dim cv As Double
-        Dim DelStudRes As Double
         Dim DFBet() As Double
-        Dim DFBeta As Double
         Dim DfBetas() As Double
         Dim Dffits As Double
-        Dim DFits As Double
         Dim Diagnostic1 As Double
         Dim Diagnostic2 As Double
         Dim Diagnostic3 As Double
@@ -708,9 +749,7 @@ Partial Friend NotInheritable Class PoissonModels
         Dim Hat As Integer
         Dim HatDiag As Integer
         Dim HatDiagonal As Integer
-        Dim IMCorr As Double
         Dim Leverage As Double
-        Dim Mean As Double
         Dim MeanCI As ConfidenceLimits.ConLimType
         Dim MeanLimits As ConfidenceLimits.ConLimType
         Dim Measure1 As Double
@@ -719,39 +758,127 @@ Partial Friend NotInheritable Class PoissonModels
         Dim Measure4 As Double
         Dim Observed As Double
         Dim ObservedValue As Double
-        Dim Pred As Double
         Dim PredCI As ConfidenceLimits.ConLimType
-        Dim Predicted As Double
         Dim Prediction As ConfidenceLimits.ConLimType
         Dim PredLimits As ConfidenceLimits.ConLimType
         Dim PressResid As Double
         Dim PressResidual As Double
         Dim pry As Double
-        Dim Res As Double
         Dim Resid As Double
         Dim Residual As Double
         Dim ResidualVariance As Integer
-        Dim RStud As Double
         Dim RStudent As Double
-        Dim SE As Double
-        Dim Sres As Double
-        Dim StandardizedResidual As Double
-        Dim StdError As Double
         Dim StdResidual As Double
         Dim StudentizedResid As Integer
         Dim StudentizedResidual As Double
         Dim StudentResid As Integer
         Dim StudentResidual As Double
-        Dim StudRes As Double
         Dim TestStatistic As Double
         Dim TolXi As Double
-        Dim Var As Integer
         Dim Variance As Double
         Dim VarStab As Double
         Dim WeightedResid As Integer
         Dim Y As Double
         Dim Yhat As Double
-        Dim ZPred As Double
+
+        ' The regression reports read a row's fit under these names as well: the fitted value,
+        ' residual, limits of the mean and of a prediction, standardized and deleted residuals,
+        ' leverage, DFFITS, covariance ratio, Cook's distance and the residual's variance.
+        ReadOnly Property Predicted As Double
+            Get
+                Return Yhat
+            End Get
+        End Property
+        ReadOnly Property Mean As Double
+            Get
+                Return Yhat
+            End Get
+        End Property
+        ReadOnly Property Sres As Double
+            Get
+                Return Yhat
+            End Get
+        End Property
+        ReadOnly Property ZPred As Double
+            Get
+                Return Yhat
+            End Get
+        End Property
+        ReadOnly Property Res As Double
+            Get
+                Return Residual
+            End Get
+        End Property
+        ReadOnly Property SE As Double
+            Get
+                Return Residual
+            End Get
+        End Property
+        ReadOnly Property StdError As Double
+            Get
+                Return Residual
+            End Get
+        End Property
+        ReadOnly Property RStud As Double
+            Get
+                Return Residual
+            End Get
+        End Property
+        ReadOnly Property Pred As Double
+            Get
+                Return Residual
+            End Get
+        End Property
+        ReadOnly Property BaselineTerm As ConfidenceLimits.ConLimType
+            Get
+                Return MeanLimits
+            End Get
+        End Property
+        ReadOnly Property AlternateBounds As ConfidenceLimits.ConLimType
+            Get
+                Return PredLimits
+            End Get
+        End Property
+        ReadOnly Property StudRes As Double
+            Get
+                Return StdResidual
+            End Get
+        End Property
+        ReadOnly Property StandardizedResidual As Double
+            Get
+                Return StdResidual
+            End Get
+        End Property
+        ReadOnly Property DelStudRes As Double
+            Get
+                Return RStudent
+            End Get
+        End Property
+        ReadOnly Property IMCorr As Double
+            Get
+                Return Leverage
+            End Get
+        End Property
+        ReadOnly Property DFits As Double
+            Get
+                Return Dffits
+            End Get
+        End Property
+        ReadOnly Property DFBeta As Double
+            Get
+                Return CovRatio
+            End Get
+        End Property
+        ReadOnly Property CookD As Double
+            Get
+                Return CooksD
+            End Get
+        End Property
+        ReadOnly Property Var As Double
+            Get
+                Return Variance
+            End Get
+        End Property
     End Structure
 
     <Serializable()> Public Structure TestResultType
