@@ -1,15 +1,16 @@
 Namespace Reporting
 ''' <summary>
-''' The data window's side of the expressions (FormulaParser): the variables a statement may
-''' name, checks of a statement's brackets and words, the arguments of a transformation, and the
-''' recalculation of the transformed variables (a variable whose Transform is an expression of
-''' other variables) when the data change.
+''' The formulas and transforms of the data sheet: what the import of a worksheet file calls,
+''' and the data window's side of the expressions (FormulaParser): the variables a statement may
+''' name, checks of a statement's brackets and words, and the recalculation of the transformed
+''' variables (a variable whose Transform is an expression of other variables) when the data
+''' change.
 ''' </summary>
-Module FormulaParser2
+Partial Module FormulaParser2
 
-    ''' <summary>Readies the parser: statements name the data sheet's variables (FilterEngine.FindVariableIndex).</summary>
+    ''' <summary>Readies the parser: statements name the data sheet's variables (CellWriter.GetVariableNumber).</summary>
     Sub Initialize()
-        FormulaParser.VariableNumber = AddressOf FilterEngine.FindVariableIndex
+        FormulaParser.VariableNumber = AddressOf CellWriter.GetVariableNumber
         ReportSettings.ParserLoadCount += 1
         ReportSettings.ParserState = 1
     End Sub
@@ -56,29 +57,6 @@ Module FormulaParser2
         ReDim varNames(varCount)
         For k As Integer = 1 To varCount
             varNames(k) = names(k - 1)
-        Next
-    End Sub
-
-    ''' <summary>
-    ''' The arguments of a transformation, the variables text names between its separators
-    ''' (StringTable 37148): tokens(1 To nTokens) hold their numbers; nMaxVars grows to the
-    ''' highest. sError holds a name that is no variable.
-    ''' </summary>
-    Sub ParseTokens(ByVal text As String, ByRef nTokens As Integer, ByRef tokens() As DataTypes.ValueType, ByRef nMaxVars As Integer, ByRef sError As String)
-        If FormulaParser.VariableNumber Is Nothing Then Initialize()
-        Dim parts() As String = Strings.Split(If(text, ""), StringTable.GetString(37148))
-        nTokens = parts.Length
-        ReDim tokens(nTokens)
-        sError = ""
-        For k As Integer = 1 To nTokens
-            Dim name As String = Trim(parts(k - 1))
-            If name.Length > 1 AndAlso (name.StartsWith("""") AndAlso name.EndsWith("""")) Then name = name.Substring(1, name.Length - 2)
-            tokens(k).VarNo = FormulaParser.VariableNumber(name)
-            If tokens(k).VarNo <= 0 Then
-                sError = name
-                Return
-            End If
-            nMaxVars = Math.Max(nMaxVars, tokens(k).VarNo)
         Next
     End Sub
 
@@ -132,8 +110,23 @@ Module FormulaParser2
         If redraw Then AppContext.ActiveDocument.GridWindow.SpreadControl.Refresh()
     End Sub
 
-    Sub ShowSpread(ByVal shown As Boolean)
-        CellWriter.DatasheetDisplayed(shown)
+    ''' <summary>Shows (or hides) the grid of the data sheet.</summary>
+    Sub ShowSpread(ByVal show As Boolean)
+        AppContext.ActiveDocument.GetGridForm().GetSpread().Visible = show
+    End Sub
+
+    ''' <summary>
+    ''' Reads text as variable names separated by commas: tokens(1 to count) get their variable
+    ''' numbers (VarNo). A name that is no variable among the first maxVars is put in errorText.
+    ''' </summary>
+    Sub ParseTokens(ByVal text As String, ByRef count As Integer, ByRef tokens() As DataTypes.ValueType, ByVal maxVars As Integer, ByRef errorText As String)
+        Dim names() As String = Nothing
+        count = StringSplitter.SplitText(text, ",", names)
+        ReDim tokens(count)
+        For i As Integer = 1 To count
+            tokens(i).VarNo = CellWriter.GetVariableNumber(names(i))
+            If tokens(i).VarNo = 0 OrElse tokens(i).VarNo > maxVars Then errorText = names(i)
+        Next
     End Sub
 
 End Module
