@@ -672,7 +672,6 @@ Partial Module CategoryModels
         Dim c23782498bba95cec0c8d5e38b5318831 As Integer
         Dim c2cc7103d59b7f98b50c889bb99eb3998 As Integer
         Dim c324b5a93a2823916d1fb6ead8e773191 As Integer
-        Dim c3f6f3f3a06c141041dcca45a14c35ada() As PrintRecords.StatResult
         Dim c40264372bdfef5e36352a1746a609764 As Integer
         Dim c40ad80a7ba67d7e4a881062ac5852001 As Integer
         Dim c4769fc3994d145c5477fba2c19b6af88 As Integer
@@ -690,7 +689,6 @@ Partial Module CategoryModels
         Dim c983c09b2583b5230b9ec292650216dab As Integer
         Dim c988721a433dd1cc3b31e9b1db7d2c80d As Integer
         Dim c9d5242e1692986981eb826091e722908 As Integer
-        Dim ca012227bf09ff04f1fe323a28e304ac8 As Integer
         Dim cab7f978d03458bc2d5bd8810980214b6 As Integer
         Dim CaClrs As Double
         Dim cb18cf0e64792c575ee9df6295df581d7 As Integer
@@ -1730,7 +1728,6 @@ Partial Module CategoryModels
         Dim TempRowVarName As String
         Dim TertiaryStage As SectionVariable.P2ScoreType
         Dim Test As AlphaSettingType
-        Dim TestResults() As Double
         Dim Tests() As TestStatisticType
         Dim ThirdHeaderPrinted As Integer
         Dim ThirdMode0Setting261 As Integer
@@ -1792,6 +1789,32 @@ Partial Module CategoryModels
         Dim YValue As Integer
         Dim Z2 As Double
         Dim Z2C As Double
+
+        ' The hypothesis rows FillPanelResults fills (and the panel sizes by PageLimit) are the
+        ' test rows the report reads.
+        Property c3f6f3f3a06c141041dcca45a14c35ada As TestStatisticType()
+            Get
+                Return Tests
+            End Get
+            Set(value As TestStatisticType())
+                Tests = value
+            End Set
+        End Property
+
+        Property TestResults As TestStatisticType()
+            Get
+                Return Tests
+            End Get
+            Set(value As TestStatisticType())
+                Tests = value
+            End Set
+        End Property
+
+        ReadOnly Property ca012227bf09ff04f1fe323a28e304ac8 As Integer
+            Get
+                Return PageLimit
+            End Get
+        End Property
     End Structure
 
     <Serializable()> Structure SampleCell
@@ -1943,13 +1966,20 @@ Partial Module CategoryModels
         End Function
     End Structure
 
+    ''' <summary>
+    ''' A test of a report: its level Alpha, statistic Ts and probability Prob (-1.7E+308 when not
+    ''' computed), the estimate Value, and for a two one-sided tests procedure the two tests
+    ''' (TS1, Prob1 and TS2, Prob2).
+    ''' </summary>
     <Serializable()> Structure TestStatisticType
-        Dim Prob As Integer
-        Dim Prob1 As Integer
-        Dim Prob2 As Integer
+        Dim Alpha As Double
+        Dim Prob As Double
+        Dim Prob1 As Double
+        Dim Prob2 As Double
         Dim Ts As Double
         Dim TS1 As Double
         Dim TS2 As Double
+        Dim Value As Double
     End Structure
 
     <Serializable()> Structure VariableNameType

@@ -151,5 +151,197 @@ Module HypothesisCalculator
         Return (x1 / CDbl(n1) - x2 / CDbl(n2)) / se
     End Function
 
+
+    '---------------------------------------------------------------- the hypothesis rows
+
+    ''' <summary>
+    ''' The test numbers of FillPanelResults' sections: per section, for the difference, the ratio
+    ''' and the odds ratio, the asymptotic tests then the exact ones, one per score statistic
+    ''' (Farrington-Manning, Miettinen-Nurminen and, but for the odds ratio, Gart-Nam with
+    ''' skewness). Sections: tests of equality to the hypothesised values, two one-sided sections
+    ''' of tests against them (less than 100 the upper tail, 100 more the lower tail) and the two
+    ''' one-sided tests of equivalence within them.
+    ''' </summary>
+    Private ReadOnly SectionTests()() As Integer = {
+        New Integer() {41, 49, 55, 43, 69, 70, 42, 52, 58, 71, 44, 72, 81, 82, 0, 91, 92, 0},
+        New Integer() {37, 50, 56, 39, 65, 66, 38, 53, 59, 67, 40, 68, 83, 84, 0, 93, 94, 0},
+        New Integer() {33, 51, 57, 35, 61, 62, 34, 54, 60, 63, 36, 64, 85, 86, 0, 95, 96, 0},
+        New Integer() {45, 73, 74, 47, 75, 76, 77, 46, 78, 79, 48, 80, 87, 88, 0, 89, 90, 0}}
+
+    ''' <summary>ProportionStatistics.ComputeTestStatistic's score tests of the difference, ratio and odds ratio.</summary>
+    Private ReadOnly ScoreTypes()() As Integer = {New Integer() {3, 103, 203}, New Integer() {19, 119, 219}, New Integer() {20, 120}}
+
+    ''' <summary>The probability of the normal z under the alternative: tail -1 lower, 1 upper, 0 either way.</summary>
+    Private Function NormalTail(ByVal z As Double, ByVal tail As Integer) As Double
+        If z = Missing Then Return Missing
+        Select Case tail
+            Case -1 : Return NormalDistribution.NormalCdf(z)
+            Case 1 : Return 1 - NormalDistribution.NormalCdf(z)
+            Case Else : Return 2 * NormalDistribution.NormalCdf(-Math.Abs(z))
+        End Select
+    End Function
+
+    ''' <summary>Group 1's proportion when group 2's is p2 and the effect (0 difference, 1 ratio, 2 odds ratio) equals value.</summary>
+    Private Function NullProportion(ByVal effect As Integer, ByVal value As Double, ByVal p2 As Double) As Double
+        Select Case effect
+            Case 0 : Return p2 + value
+            Case 1 : Return value * p2
+            Case Else : Return value * p2 / (1 - p2 + value * p2)
+        End Select
+    End Function
+
+    ''' <summary>The score statistic of a table (successes and failures of each group) for the effect's hypothesised value.</summary>
+    Private Function ScoreStatistic(ByVal testType As Integer, ByVal s1 As Double, ByVal f1 As Double, ByVal s2 As Double, ByVal f2 As Double, ByVal value As Double) As Double
+        Dim statistic As Double = Missing, skew As Double
+        ProportionStatistics.ComputeTestStatistic(testType, s1, f1, s2, f2, value, statistic, skew)
+        Return statistic
+    End Function
+
+    ''' <summary>
+    ''' The exact unconditional probability, for the observed group sizes, of a score statistic as
+    ''' far toward the alternative as the observed one (tail -1 lower, 1 upper, 0 either way):
+    ''' the largest over group 2's proportion (101 points of [0, 1]) with group 1's set by the
+    ''' hypothesis.
+    ''' </summary>
+    Private Function ExactTail(ByVal testType As Integer, ByVal effect As Integer, ByVal value As Double, ByVal n1 As Integer, ByVal n2 As Integer, ByVal observed As Double, ByVal tail As Integer) As Double
+        If observed = Missing Then Return Missing
+        Dim extreme(n1, n2) As Boolean
+        For x1 As Integer = 0 To n1
+            For x2 As Integer = 0 To n2
+                Dim s As Double = ScoreStatistic(testType, x1, n1 - x1, x2, n2 - x2, value)
+                If s = Missing Then Continue For
+                extreme(x1, x2) = If(tail < 0, s <= observed + 0.0000000001, If(tail > 0, s >= observed - 0.0000000001, Math.Abs(s) >= Math.Abs(observed) - 0.0000000001))
+            Next
+        Next
+        Dim largest As Double = 0
+        For k As Integer = 0 To 100
+            Dim p2 As Double = k / 100, p1 As Double = NullProportion(effect, value, p2)
+            If p1 < 0 OrElse p1 > 1 Then Continue For
+            Dim sum As Double = 0
+            For x1 As Integer = 0 To n1
+                For x2 As Integer = 0 To n2
+                    If extreme(x1, x2) Then sum += MathNet.Numerics.Distributions.Binomial.PMF(p1, n1, x1) * MathNet.Numerics.Distributions.Binomial.PMF(p2, n2, x2)
+                Next
+            Next
+            largest = Math.Max(largest, sum)
+        Next
+        Return Math.Min(1, largest)
+    End Function
+
+    ''' <summary>One test into a row: the score statistic of the effect at value and its asymptotic or exact probability.</summary>
+    Private Sub ScoreTest(ByVal testType As Integer, ByVal effect As Integer, ByVal value As Double, ByVal exact As Boolean, ByVal tail As Integer, ByVal cells() As Integer, ByRef ts As Double, ByRef prob As Double)
+        ts = ScoreStatistic(testType, cells(1), cells(2), cells(3), cells(4), value)
+        prob = If(exact, ExactTail(testType, effect, value, cells(1) + cells(2), cells(3) + cells(4), ts, tail), NormalTail(ts, tail))
+    End Sub
+
+    ''' <summary>Statistic and two-sided, lower and upper probabilities of a normal z into rows first, first + 1 and first + 2.</summary>
+    Private Sub StoreNormal(ByVal z As Double, ByVal first As Integer, ByRef rows() As CategoryModels.TestStatisticType)
+        For k As Integer = 0 To 2
+            rows(first + k).Ts = z
+            rows(first + k).Prob = NormalTail(z, If(k = 0, 0, If(k = 1, -1, 1)))
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Fills the test rows(testNumber) of the two proportions in row: successes and failures of
+    ''' group 1 (c2cc71..., c6d090...) and of group 2 (c80d8d..., c61e6b...), and the hypothesised
+    ''' difference (cbecb6...), ratio (ce00ee...) and odds ratio (c5a568...). Tests 1 to 24 are
+    ''' those of equal proportions: z tests of the difference (1-3 two-sided, lower, upper), the
+    ''' Pearson (4), Yates (5) and likelihood-ratio (9) chi-squares, the continuity-corrected z
+    ''' (6-8), the Miettinen-Nurminen score z (13-15), Fisher's exact test (16 doubled, 17 mid-p,
+    ''' 18 two-sided, 19 upper, 20 lower), the exact unconditional score test (21-23) and for the
+    ''' odds ratio the log odds z (24-26), its score test (27-29) and Fisher's test (30-32, two-sided,
+    ''' lower, upper). The others are the score tests of SectionTests; an equivalence row holds
+    ''' the test against each bound (TS1, Prob1 and TS2, Prob2) and their larger probability.
+    ''' </summary>
+    Sub FillHypothesisRow(ByVal testNumber As Integer, ByVal ratioSection As Integer, ByVal oddsSection As Integer, ByVal equalitySection As Integer, ByVal reserved As Integer, ByRef row As CategoryModels.HypothesisRowType, ByRef rows() As CategoryModels.TestStatisticType, ByVal panel As FENBEFEN.PanelFrm)
+        Dim cells() As Integer = {0, row.c2cc7103d59b7f98b50c889bb99eb3998, row.c6d0904ec9e67cbc4d86e4546c4a588bf, row.c80d8d5c09217a0777a2aea8333b31000, row.c61e6b93fd1192f21ae3f039a08c1e3c7}
+        Dim n1 As Double = cells(1) + cells(2), n2 As Double = cells(3) + cells(4)
+        If n1 <= 0 OrElse n2 <= 0 OrElse rows Is Nothing OrElse testNumber > rows.GetUpperBound(0) Then Return
+        ProgressReporter.DoEvents2()
+        Dim p1 As Double = cells(1) / n1, p2 As Double = cells(3) / n2
+        Dim pooled As Double = (cells(1) + cells(3)) / (n1 + n2)
+        Select Case testNumber
+            Case 1
+                StoreNormal(ScoreStatistic(0, cells(1), cells(2), cells(3), cells(4), 0), 1, rows)
+                Dim z As Double = (p1 - p2) / Math.Sqrt(pooled * (1 - pooled) * (1 / n1 + 1 / n2))
+                rows(4).Ts = z * z
+                rows(4).Prob = 1 - NormalDistribution.ComputeLogRatio(rows(4).Ts, 1)
+            Case 5
+                Dim yates As Double = (Math.Abs(cells(1) * cells(4) - cells(2) * cells(3)) - (n1 + n2) / 2) ^ 2 * (n1 + n2) / (n1 * n2 * (cells(1) + cells(3)) * (cells(2) + cells(4)))
+                rows(5).Ts = yates
+                rows(5).Prob = 1 - NormalDistribution.ComputeLogRatio(yates, 1)
+                Dim z As Double = ScoreStatistic(1, cells(1), cells(2), cells(3), cells(4), 0)
+                rows(8).Ts = z : rows(8).Prob = NormalTail(z, 0)
+                rows(6).Ts = z : rows(6).Prob = NormalTail(z, -1)
+                rows(7).Ts = z : rows(7).Prob = NormalTail(z, 1)
+            Case 9
+                Dim g As Double = 0
+                For k As Integer = 1 To 4
+                    Dim expected As Double = If(k <= 2, n1, n2) * If(k Mod 2 = 1, pooled, 1 - pooled)
+                    If cells(k) > 0 Then g += 2 * cells(k) * Math.Log(cells(k) / expected)
+                Next
+                rows(9).Ts = g
+                rows(9).Prob = 1 - NormalDistribution.ComputeLogRatio(g, 1)
+            Case 13
+                StoreNormal(ScoreStatistic(103, cells(1), cells(2), cells(3), cells(4), 0), 13, rows)
+            Case 16, 24
+                Dim table As New DataRecords.ColorSetting With {.N11 = cells(1), .N12 = cells(2), .N21 = cells(3), .N22 = cells(4), .Status = 1}
+                TableTests.RunTableTests(table)
+                If testNumber = 16 Then
+                    Dim observed As Double = MathNet.Numerics.Distributions.Hypergeometric.PMF(CInt(n1 + n2), cells(1) + cells(3), CInt(n1), cells(1))
+                    rows(18).Prob = table.FirstProbability
+                    rows(16).Prob = Math.Min(1, 2 * Math.Min(table.SecondProbability, table.ThirdProbability))
+                    rows(17).Prob = Math.Max(0, table.FirstProbability - observed / 2)
+                    rows(20).Prob = table.SecondProbability
+                    rows(19).Prob = table.ThirdProbability
+                    For k As Integer = 16 To 20
+                        rows(k).Ts = cells(1)
+                    Next
+                Else
+                    If cells(1) > 0 AndAlso cells(2) > 0 AndAlso cells(3) > 0 AndAlso cells(4) > 0 Then
+                        Dim logOdds As Double = Math.Log(cells(1) * cells(4) / (cells(2) * cells(3)))
+                        StoreNormal(logOdds / Math.Sqrt(1.0 / cells(1) + 1.0 / cells(2) + 1.0 / cells(3) + 1.0 / cells(4)), 24, rows)
+                    End If
+                    StoreNormal(ScoreStatistic(20, cells(1), cells(2), cells(3), cells(4), 1), 27, rows)
+                    rows(32).Prob = table.FirstProbability
+                    rows(31).Prob = table.SecondProbability
+                    rows(30).Prob = table.ThirdProbability
+                    For k As Integer = 30 To 32
+                        rows(k).Ts = cells(1)
+                    Next
+                End If
+            Case 21
+                Dim z As Double = ScoreStatistic(3, cells(1), cells(2), cells(3), cells(4), 0)
+                For k As Integer = 0 To 2
+                    rows(21 + k).Ts = z
+                    rows(21 + k).Prob = ExactTail(3, 0, 0, CInt(n1), CInt(n2), z, If(k = 0, 0, If(k = 1, -1, 1)))
+                Next
+            Case Else
+                Dim code As Integer = If(testNumber > 100, testNumber - 100, testNumber)
+                For section As Integer = 0 To 3
+                    Dim position As Integer = Array.IndexOf(SectionTests(section), code)
+                    If position < 0 Then Continue For
+                    Dim effect As Integer = position \ 6
+                    Dim testType As Integer = ScoreTypes(effect)(position Mod 3)
+                    Dim exact As Boolean = position Mod 6 >= 3
+                    Dim value As Double = If(effect = 0, row.cbecb62b07884bee5271475adb21e7cc7, If(effect = 1, row.ce00ee8455c140746115b80825a0023ac, row.c5a568cbe159aafb46b1913baf0574b44))
+                    With rows(testNumber)
+                        If section < 3 Then
+                            ScoreTest(testType, effect, value, exact, If(section = 0, 0, If(testNumber > 100, -1, 1)), cells, .Ts, .Prob)
+                        Else
+                            Dim lower As Double = If(effect = 0, -Math.Abs(value), Math.Min(value, 1 / value))
+                            Dim upper As Double = If(effect = 0, Math.Abs(value), Math.Max(value, 1 / value))
+                            ScoreTest(testType, effect, lower, exact, 1, cells, .TS1, .Prob1)
+                            ScoreTest(testType, effect, upper, exact, -1, cells, .TS2, .Prob2)
+                            .Prob = Math.Max(.Prob1, .Prob2)
+                            .Ts = If(.Prob1 >= .Prob2, .TS1, .TS2)
+                        End If
+                    End With
+                    Exit For
+                Next
+        End Select
+    End Sub
+
 End Module
 End Namespace
