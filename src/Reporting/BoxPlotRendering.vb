@@ -932,7 +932,7 @@ Partial Module BoxPlotRendering
 
     End Sub
 
-    Public Sub AddPlotPoint(ByRef numObjects As Int32, _
+    Public Sub AddPlotObject(ByRef numObjects As Int32, _
                             ByVal groupNo As Int32, _
                             ByVal grp1 As Int32, _
                             ByVal grp2 As Int32, _

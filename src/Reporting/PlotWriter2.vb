@@ -87,9 +87,59 @@ Module PlotWriter2
 
     Private Sub DrawXYPlot(ByVal sp As ScatterPlots.SpInParmsType, ByVal data() As ScatterPlots.PlotArrayType, ByVal connected As Boolean, ByVal contour As Boolean, ByVal curve As Func(Of Integer, Double, Double))
         If data Is Nothing Then Exit Sub
-        Dim plot As ScatterPlots.ScatterPlotType
         Dim numRows As Integer = Math.Min(sp.NumRows, data.Length - 1)
         Dim numGroups As Integer = Math.Max(sp.NumGroups, 1)
+        Dim symbols As ScatterPlots.SymbolGroupsStructure = LegendDrawer.GroupSymbols(numGroups)
+
+        Dim xMin As Double = Double.MaxValue, xMax As Double = Double.MinValue
+        Dim yMin As Double = Double.MaxValue, yMax As Double = Double.MinValue
+        For row As Integer = 1 To numRows
+            With data(row)
+                If .X = Missing OrElse .Y = Missing OrElse .F < 0 Then Continue For
+                xMin = Math.Min(xMin, .X) : xMax = Math.Max(xMax, .X)
+                yMin = Math.Min(yMin, .Y) : yMax = Math.Max(yMax, .Y)
+            End With
+        Next
+        If xMin > xMax Then xMin = 0 : xMax = 1 : yMin = 0 : yMax = 1
+        Dim plot As ScatterPlots.ScatterPlotType = NewPlot(sp, xMin, xMax, yMin, yMax)
+
+        Using metafile As Imaging.Metafile = AxisUtil.CreateMetafile(sp.MetaFileName)
+            If metafile Is Nothing Then Exit Sub
+            Using g As Graphics = Graphics.FromImage(metafile)
+                DrawFrame(plot, numGroups, sp.GroupName, symbols, g)
+                If contour Then DrawGridCells(data, numRows, plot.Axis(3), plot.Axis(0), g)
+                For group As Integer = 1 To If(contour, 0, numGroups)
+                    Dim symbol As ScatterPlots.SymbolStructure = PlotShapeDrawer.ca120e72210e0001279fb78c6336caa78(group, symbols)
+                    Dim points As New List(Of PointF)
+                    For row As Integer = 1 To numRows
+                        With data(row)
+                            If Math.Max(Math.Abs(.Group), 1) <> group OrElse .X = Missing OrElse .Y = Missing OrElse .F < 0 Then Continue For
+                            points.Add(New PointF(CSng(.X * plot.Axis(3).Slope + plot.Axis(3).Intercept), CSng(.Y * plot.Axis(0).Slope + plot.Axis(0).Intercept)))
+                        End With
+                    Next
+                    If connected AndAlso points.Count > 1 Then
+                        points.Sort(Function(a, b) a.X.CompareTo(b.X))
+                        Using pen As New Pen(Color.FromArgb(symbol.Fill.Color), 1)
+                            g.DrawLines(pen, points.ToArray())
+                        End Using
+                    End If
+                    For Each point As PointF In points
+                        PlotShapeDrawer.PlotSymbol(symbol, point.X, point.Y, g)
+                    Next
+                    If curve IsNot Nothing Then DrawCurve(group, curve, plot.Axis(3), plot.Axis(0), Color.FromArgb(symbol.Fill.Color), g)
+                Next
+                DrawGroupLegend(plot, sp.GroupName, symbols, g)
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A plot in the scatter plot writer's look: X on the bottom axis and Y on the left over the
+    ''' rounded ranges given, the titles of sp.Labels and a legend of the groups under Labels.G
+    ''' when there is more than one.
+    ''' </summary>
+    Friend Function NewPlot(ByVal sp As ScatterPlots.SpInParmsType, ByVal xMin As Double, ByVal xMax As Double, ByVal yMin As Double, ByVal yMax As Double) As ScatterPlots.ScatterPlotType
+        Dim plot As ScatterPlots.ScatterPlotType
         plot.Meta.Initialize(0)
         ReDim plot.Axis(3)
         For slot As Integer = 0 To 3
@@ -119,92 +169,64 @@ Module PlotWriter2
         plot.Legend.Label.Text = sp.Labels.G
         plot.Legend.Margin = {20, 20, 20, 20}
         plot.Legend.ShowFrame = 1
-        Dim symbols As ScatterPlots.SymbolGroupsStructure = LegendDrawer.GroupSymbols(numGroups)
-
-        Dim xMin As Double = Double.MaxValue, xMax As Double = Double.MinValue
-        Dim yMin As Double = Double.MaxValue, yMax As Double = Double.MinValue
-        For row As Integer = 1 To numRows
-            With data(row)
-                If .X = Missing OrElse .Y = Missing OrElse .F < 0 Then Continue For
-                xMin = Math.Min(xMin, .X) : xMax = Math.Max(xMax, .X)
-                yMin = Math.Min(yMin, .Y) : yMax = Math.Max(yMax, .Y)
-            End With
-        Next
-        If xMin > xMax Then xMin = 0 : xMax = 1 : yMin = 0 : yMax = 1
         AxisUtil.SetAxisRange(plot.Axis(2), plot.Axis(3), xMin, xMax)
         AxisUtil.SetAxisRange(plot.Axis(0), plot.Axis(1), yMin, yMax)
         For slot As Integer = 0 To 3
             ComputeAxisFormat(plot.Axis(slot))
         Next
+        Return plot
+    End Function
 
-        Using metafile As Imaging.Metafile = AxisUtil.CreateMetafile(sp.MetaFileName)
-            If metafile Is Nothing Then Exit Sub
-            Using g As Graphics = Graphics.FromImage(metafile)
-                g.SmoothingMode = SmoothingMode.AntiAlias
-                g.TextRenderingHint = ReportSettings.OutputTextRenderingHint
-                Dim message As String = ""
-                For slot As Integer = 0 To 3
-                    AxisDrawer.MeasureAxis(plot.Axis(slot), message, g)
-                Next
-                LegendDrawer.InitializeLegend(numGroups, plot.Legend)
-                plot.Legend.MarginInside = {6, 6, 6, 6}
-                LegendDrawer.SetupLegend(1, plot.Legend, g)
-                For pass As Integer = 1 To 2
-                    LegendDrawer.GroupEntries(pass, plot.Legend, sp.GroupName, symbols, Nothing, g)
-                Next
-                LegendDrawer.AdjustForLegend(plot.PD.DataWidth, plot.PD.DataHeight, plot.Legend)
-                PlotMath.LayOutPlot(plot.Meta, plot.Axis, plot.Labs, plot.Legend, {12.0, 30.0, 12.0, 12.0}, plot.PD.DataWidth, plot.PD.DataHeight, g)
-                PlotShapeDrawer.FillRegion(0, plot.PD.BackgroundFill, 0, plot.Meta.RightEdge, 0, plot.Meta.Bottom, g)
-                Dim intercept, slope As Double
-                PlotMath.ComputeSlopeIntercept(plot.Axis(3).Ref.Minimum, plot.Axis(3).Ref.Maximum, plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), intercept, slope)
-                For Each slot As Integer In {2, 3}
-                    plot.Axis(slot).Intercept = intercept : plot.Axis(slot).Slope = slope
-                Next
-                PlotMath.ComputeSlopeIntercept(plot.Axis(0).Ref.Minimum, plot.Axis(0).Ref.Maximum, plot.Meta.AxisLoc(3), plot.Meta.AxisLoc(2), intercept, slope)
-                For Each slot As Integer In {0, 1}
-                    plot.Axis(slot).Intercept = intercept : plot.Axis(slot).Slope = slope
-                Next
-                For slot As Integer = 0 To 3
-                    PlotShapeDrawer.DrawAxis(-1, plot.Axis(slot), plot.Meta, g)
-                    If plot.Axis(slot).Ref.Active = 0 Then Continue For
-                    PlotShapeDrawer.DrawAxis(If(slot < 2, 7, 4), plot.Axis(slot), plot.Meta, g)
-                    PlotShapeDrawer.DrawAxis(If(slot < 2, 9, 6), plot.Axis(slot), plot.Meta, g)
-                    PlotMath.DrawTickLabels(plot.Axis(slot), g, False)
-                Next
-                DrawHorizontalTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title1(2), 2, plot.Labs.Title1(2), g)
-                DrawHorizontalTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title2(2), 2, plot.Labs.Title2(2), g)
-                DrawHorizontalTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.AxisLabelLoc(3), 3, plot.Axis(3).Label, g)
-                DrawVerticalTitle(plot.Meta.AxisLabelLoc(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Axis(0).Label, g)
+    ''' <summary>
+    ''' Lays a plot out on g with the legend entries of its groups, and draws its background,
+    ''' axes, tick labels and titles; the axes get their maps from values to pixels.
+    ''' </summary>
+    Friend Sub DrawFrame(ByRef plot As ScatterPlots.ScatterPlotType, ByVal numGroups As Integer, ByVal groupNames() As String, ByVal symbols As ScatterPlots.SymbolGroupsStructure, ByRef g As Graphics)
+        g.SmoothingMode = SmoothingMode.AntiAlias
+        g.TextRenderingHint = ReportSettings.OutputTextRenderingHint
+        Dim message As String = ""
+        For slot As Integer = 0 To 3
+            AxisDrawer.MeasureAxis(plot.Axis(slot), message, g)
+        Next
+        LegendDrawer.InitializeLegend(numGroups, plot.Legend)
+        plot.Legend.MarginInside = {6, 6, 6, 6}
+        LegendDrawer.SetupLegend(1, plot.Legend, g)
+        For pass As Integer = 1 To 2
+            LegendDrawer.GroupEntries(pass, plot.Legend, groupNames, symbols, Nothing, g)
+        Next
+        LegendDrawer.AdjustForLegend(plot.PD.DataWidth, plot.PD.DataHeight, plot.Legend)
+        PlotMath.LayOutPlot(plot.Meta, plot.Axis, plot.Labs, plot.Legend, {12.0, 30.0, 12.0, 12.0}, plot.PD.DataWidth, plot.PD.DataHeight, g)
+        PlotShapeDrawer.FillRegion(0, plot.PD.BackgroundFill, 0, plot.Meta.RightEdge, 0, plot.Meta.Bottom, g)
+        Dim intercept, slope As Double
+        PlotMath.ComputeSlopeIntercept(plot.Axis(3).Ref.Minimum, plot.Axis(3).Ref.Maximum, plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), intercept, slope)
+        For Each slot As Integer In {2, 3}
+            plot.Axis(slot).Intercept = intercept : plot.Axis(slot).Slope = slope
+        Next
+        PlotMath.ComputeSlopeIntercept(plot.Axis(0).Ref.Minimum, plot.Axis(0).Ref.Maximum, plot.Meta.AxisLoc(3), plot.Meta.AxisLoc(2), intercept, slope)
+        For Each slot As Integer In {0, 1}
+            plot.Axis(slot).Intercept = intercept : plot.Axis(slot).Slope = slope
+        Next
+        For slot As Integer = 0 To 3
+            PlotShapeDrawer.DrawAxis(-1, plot.Axis(slot), plot.Meta, g)
+            If plot.Axis(slot).Ref.Active = 0 Then Continue For
+            PlotShapeDrawer.DrawAxis(If(slot < 2, 7, 4), plot.Axis(slot), plot.Meta, g)
+            PlotShapeDrawer.DrawAxis(If(slot < 2, 9, 6), plot.Axis(slot), plot.Meta, g)
+            PlotMath.DrawTickLabels(plot.Axis(slot), g, False)
+        Next
+        DrawHorizontalTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title1(2), 2, plot.Labs.Title1(2), g)
+        DrawHorizontalTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title2(2), 2, plot.Labs.Title2(2), g)
+        DrawHorizontalTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.AxisLabelLoc(3), 3, plot.Axis(3).Label, g)
+        DrawVerticalTitle(plot.Meta.AxisLabelLoc(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Axis(0).Label, g)
+    End Sub
 
-                If contour Then DrawGridCells(data, numRows, plot.Axis(3), plot.Axis(0), g)
-                For group As Integer = 1 To If(contour, 0, numGroups)
-                    Dim symbol As ScatterPlots.SymbolStructure = PlotShapeDrawer.ca120e72210e0001279fb78c6336caa78(group, symbols)
-                    Dim points As New List(Of PointF)
-                    For row As Integer = 1 To numRows
-                        With data(row)
-                            If Math.Max(Math.Abs(.Group), 1) <> group OrElse .X = Missing OrElse .Y = Missing OrElse .F < 0 Then Continue For
-                            points.Add(New PointF(CSng(.X * plot.Axis(3).Slope + plot.Axis(3).Intercept), CSng(.Y * plot.Axis(0).Slope + plot.Axis(0).Intercept)))
-                        End With
-                    Next
-                    If connected AndAlso points.Count > 1 Then
-                        points.Sort(Function(a, b) a.X.CompareTo(b.X))
-                        Using pen As New Pen(Color.FromArgb(symbol.Fill.Color), 1)
-                            g.DrawLines(pen, points.ToArray())
-                        End Using
-                    End If
-                    For Each point As PointF In points
-                        PlotShapeDrawer.PlotSymbol(symbol, point.X, point.Y, g)
-                    Next
-                    If curve IsNot Nothing Then DrawCurve(group, curve, plot.Axis(3), plot.Axis(0), Color.FromArgb(symbol.Fill.Color), g)
-                Next
-                If plot.Legend.ShowLegend <> 0 Then
-                    PlotShapeDrawer.DrawRect(0, plot.Legend.Fill, plot.Legend.Left, plot.Legend.Left + plot.Legend.Width, plot.Legend.Top, plot.Legend.Top + plot.Legend.Height, g)
-                    PlotShapeDrawer.BorderFull(plot.Legend.Frame, plot.Legend.Left, plot.Legend.Left + plot.Legend.Width, plot.Legend.Top, plot.Legend.Top + plot.Legend.Height, g)
-                    LegendDrawer.PrintLegend(3, plot.Legend, g)
-                    LegendDrawer.GroupEntries(3, plot.Legend, sp.GroupName, symbols, Nothing, g)
-                End If
-            End Using
-        End Using
+    ''' <summary>Draws the legend of a plot laid out by DrawFrame, when it shows one.</summary>
+    Friend Sub DrawGroupLegend(ByVal plot As ScatterPlots.ScatterPlotType, ByVal groupNames() As String, ByVal symbols As ScatterPlots.SymbolGroupsStructure, ByRef g As Graphics)
+        If plot.Legend.ShowLegend <> 0 Then
+            PlotShapeDrawer.DrawRect(0, plot.Legend.Fill, plot.Legend.Left, plot.Legend.Left + plot.Legend.Width, plot.Legend.Top, plot.Legend.Top + plot.Legend.Height, g)
+            PlotShapeDrawer.BorderFull(plot.Legend.Frame, plot.Legend.Left, plot.Legend.Left + plot.Legend.Width, plot.Legend.Top, plot.Legend.Top + plot.Legend.Height, g)
+            LegendDrawer.PrintLegend(3, plot.Legend, g)
+            LegendDrawer.GroupEntries(3, plot.Legend, groupNames, symbols, Nothing, g)
+        End If
     End Sub
 
     ''' <summary>

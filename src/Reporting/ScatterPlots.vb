@@ -798,13 +798,23 @@ Partial Module ScatterPlots
         Dim NumGroups As Integer
     End Structure
 
-    ''' <summary>One point of a line plot: censor 1 marks a censored time drawn as a tick.</summary>
+    ''' <summary>
+    ''' One point of a line plot: censor 1 marks a censored time drawn as a tick. A control chart
+    ''' point marks Y, Lower or Upper with its flag, names the run rule it breaks (Runs), and has
+    ''' its X axis label and a label of its own.
+    ''' </summary>
     <Serializable()> Structure LinePlotPointType
         Dim X As Double
         Dim Y As Double
         Dim Lower As Double
         Dim Upper As Double
         Dim Censor As Integer
+        Dim Flag As Boolean
+        Dim LowerFlag As Boolean
+        Dim UpperFlag As Boolean
+        Dim Runs As Integer
+        Dim Label As String
+        Dim PointLabel As String
     End Structure
 
     <Serializable()> Structure LineStructure : Implements ICloneable
