@@ -29,7 +29,7 @@ Module ColumnIndexer
         line.XMinMax.Max = data.XMax
         ReDim Preserve line.XYData(0)
         For m As Integer = 1 To points
-            PlotWriter.AddPlotPoint(table(group, m), m / points, line)
+            PlotWriter.AddPoint(table(group, m), m / points, line)
         Next
         ReDim Preserve line.XYData(line.NumDataPoints)
     End Sub
