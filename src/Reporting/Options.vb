@@ -11,7 +11,6 @@ Partial Friend NotInheritable Class Options
     ''' </summary>
     <Serializable()> Public Structure MarginSet
         Dim AuxiliaryValue As Double
-        Dim Calculate() As Double
         Dim Estimate As Double
         Dim FootnoteValue As Double
         Dim LowerLimit As Double

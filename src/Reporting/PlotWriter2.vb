@@ -487,7 +487,7 @@ Module PlotWriter2
     End Sub
 
     ''' <summary>The numbers in a list separated by spaces, commas or semicolons, ascending.</summary>
-    Private Function ParseValues(ByVal list As String) As List(Of Double)
+    Friend Function ParseValues(ByVal list As String) As List(Of Double)
         Dim values As New List(Of Double)
         If Len(list) = 0 Then Return values
         For Each item As String In list.Split({" "c, ","c, ";"c, ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries)
