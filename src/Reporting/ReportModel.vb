@@ -308,6 +308,15 @@ Partial Module ReportModel
             Return Boolean.Parse(ReadString())
         End Function
 
+        ''' <summary>True when no line is left to read.</summary>
+        Public Function AtEnd() As Boolean
+            Return _reader.Peek() = -1
+        End Function
+
+        Public Function ReadLine() As String
+            Return ReadString()
+        End Function
+
         ''' <summary>Moves the open file to offset bytes from origin; the next read starts there.</summary>
         Public Sub Seek(ByVal offset As Long, ByVal origin As IO.SeekOrigin)
             If _reader IsNot Nothing Then
