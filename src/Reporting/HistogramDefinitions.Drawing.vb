@@ -1,6 +1,14 @@
 Namespace Reporting
 Partial Module HistogramDefinitions
 
+    Partial Structure HistoParmsType
+        ''' <summary>Takes back the settings Serialize writes.</summary>
+        Friend Sub Deserialize(ByVal reader As SettingsReader)
+            Active = reader.Take()
+            MaxUniques = reader.Take()
+        End Sub
+    End Structure
+
     Private Const Missing As Double = -1.7E+308
 
 #Region "Histogram"
