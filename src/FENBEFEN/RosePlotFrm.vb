@@ -33,7 +33,10 @@ Public NotInheritable Class RosePlotFrm
         For Each candidate As ScatterPlots.RosePlotInType In New ScatterPlots.RosePlotInType() {RosePlotInf, Parms, InParms, RosePlotIn1}
             If candidate.XYData IsNot Nothing Then _input = candidate
         Next
-        Return _input.InString
+        If Len(_input.InString) > 0 Then Return _input.InString
+        Dim defaults As ScatterPlots.RosePlotType
+        defaults.Initialize("")
+        Return defaults.Serialize()
     End Function
 
     Protected Overrides Sub SaveSetup(ByVal inString As String)

@@ -234,5 +234,94 @@ Partial Module ScatterPlots
         End Sub
     End Structure
 
+    Partial Structure RosePlotType
+
+        ''' <summary>
+        ''' The rose plot settings as fields joined by ReportSettings.FieldDelimiter, as the rose
+        ''' plot window shows them for editing: the values of the rose, then its axes, grid lines,
+        ''' symbols, lines, fills, titles, legend and plot area.
+        ''' </summary>
+        Friend Function Serialize() As String
+            Dim d As String = ReportSettings.FieldDelimiter
+            Return BinOffset.ToString & d & BinOffsetData.ToString & d & DataType.ToString & d & Direction.ToString & d & GroupDisplay.ToString & d & _
+                HistogramBasePercent.ToString & d & InteriorObjects.ToString & d & InteriorObjectsBins.ToString & d & InteriorObjectsMax.ToString & d & InteriorObjectsRadius.ToString & d & _
+                MagnitudeLabelAngle.ToString & d & MagnitudeLabelShiftHorizontal.ToString & d & MagnitudeLabelShiftVertical.ToString & d & MagnitudeType.ToString & d & MeanLineRadius.ToString & d & _
+                MeanSymbolRadius.ToString & d & NumMagnitudeCircles.ToString & d & NumRadialAxes.ToString & d & RawDataBins.ToString & d & RawDataRadius.ToString & d & _
+                RawDataWidth.ToString & d & ReferenceAngle.ToString & d & ReferenceCircleLabelRadiusAdd.ToString & d & ReferenceCircleNumMajorTicks.ToString & d & ReferenceCircleNumMinorTicks.ToString & d & _
+                ReferenceCircleRadius.ToString & d & RosePetalWidth.ToString & d & ShowAlternateBinFill.ToString & d & ShowInteriorObjectsBorders.ToString & d & ShowInteriorObjectsFills.ToString & d & _
+                ShowMagnitudeCircles.ToString & d & ShowMagnitudeLabels.ToString & d & ShowMagnitudeLine.ToString & d & ShowMeanLines.ToString & d & ShowMeanSymbols.ToString & d & _
+                ShowReferenceCircle.ToString & d & ShowReferenceCircleLabels.ToString & d & ShowReferenceCircleMajorTickmarks.ToString & d & ShowReferenceCircleMinorTickmarks.ToString & d & Axis(0).Serialize & d & _
+                Axis(1).Serialize & d & Axis(2).Serialize & d & Axis(3).Serialize & d & GridLine1(0).Serialize & d & GridLine1(1).Serialize & d & _
+                GridLine2(0).Serialize & d & GridLine2(1).Serialize & d & ExtraSymbols.Serialize & d & InteriorObjectsBorders.Serialize & d & InteriorObjectsFills.Serialize & d & _
+                Labs.Serialize & d & Legend.Serialize & d & MeanLines.Serialize & d & MeanSymbols.Serialize & d & PD.Serialize & d & _
+                Symbols.Serialize
+        End Function
+
+        ''' <summary>Takes back the settings Serialize writes; a shorter or damaged string sets the fields before it ends.</summary>
+        Private Sub ReadSettings(ByVal inString As String)
+            Dim reader As New SettingsReader(inString)
+            Try
+                BinOffset = reader.Take()
+                BinOffsetData = reader.Take()
+                DataType = reader.Take()
+                Direction = reader.Take()
+                GroupDisplay = reader.Take()
+                HistogramBasePercent = reader.Take()
+                InteriorObjects = reader.Take()
+                InteriorObjectsBins = reader.Take()
+                InteriorObjectsMax = reader.Take()
+                InteriorObjectsRadius = reader.Take()
+                MagnitudeLabelAngle = reader.Take()
+                MagnitudeLabelShiftHorizontal = reader.Take()
+                MagnitudeLabelShiftVertical = reader.Take()
+                MagnitudeType = reader.Take()
+                MeanLineRadius = reader.Take()
+                MeanSymbolRadius = reader.Take()
+                NumMagnitudeCircles = reader.Take()
+                NumRadialAxes = reader.Take()
+                RawDataBins = reader.Take()
+                RawDataRadius = reader.Take()
+                RawDataWidth = reader.Take()
+                ReferenceAngle = reader.Take()
+                ReferenceCircleLabelRadiusAdd = reader.Take()
+                ReferenceCircleNumMajorTicks = reader.Take()
+                ReferenceCircleNumMinorTicks = reader.Take()
+                ReferenceCircleRadius = reader.Take()
+                RosePetalWidth = reader.Take()
+                ShowAlternateBinFill = CBool(reader.Take())
+                ShowInteriorObjectsBorders = CBool(reader.Take())
+                ShowInteriorObjectsFills = CBool(reader.Take())
+                ShowMagnitudeCircles = reader.Take()
+                ShowMagnitudeLabels = reader.Take()
+                ShowMagnitudeLine = reader.Take()
+                ShowMeanLines = reader.Take()
+                ShowMeanSymbols = reader.Take()
+                ShowReferenceCircle = reader.Take()
+                ShowReferenceCircleLabels = reader.Take()
+                ShowReferenceCircleMajorTickmarks = reader.Take()
+                ShowReferenceCircleMinorTickmarks = reader.Take()
+                Axis(0).Deserialize(reader)
+                Axis(1).Deserialize(reader)
+                Axis(2).Deserialize(reader)
+                Axis(3).Deserialize(reader)
+                GridLine1(0).Deserialize(reader)
+                GridLine1(1).Deserialize(reader)
+                GridLine2(0).Deserialize(reader)
+                GridLine2(1).Deserialize(reader)
+                ExtraSymbols.Deserialize(reader)
+                InteriorObjectsBorders.Deserialize(reader)
+                InteriorObjectsFills.Deserialize(reader)
+                Labs.Deserialize(reader)
+                Legend.Deserialize(reader)
+                MeanLines.Deserialize(reader)
+                MeanSymbols.Deserialize(reader)
+                PD.Deserialize(reader)
+                Symbols.Deserialize(reader)
+            Catch ex As Exception When TypeOf ex Is InvalidOperationException OrElse TypeOf ex Is InvalidCastException
+            End Try
+        End Sub
+
+    End Structure
+
 End Module
 End Namespace

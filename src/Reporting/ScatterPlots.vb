@@ -1392,8 +1392,8 @@ Partial Module ScatterPlots
 
         ''' <summary>
         ''' Starting values for a rose plot: four axes, the legend, titles, plot data and layout reset,
-        ''' and the circles, lines and labels of the rose drawn once in black. InString is the saved
-        ''' form setting; its values are read by LoadParms.
+        ''' and the circles, lines and labels of the rose drawn once in black; then InString, the
+        ''' settings the rose plot window edits, read over them as Serialize writes them.
         ''' </summary>
         Friend Sub Initialize(ByVal InString As String)
             ReDim Axis(3)
@@ -1438,6 +1438,7 @@ Partial Module ScatterPlots
             ShowMagnitudeLine = 1
             ReferenceCircleRadius = 1
             HistogramBasePercent = 0
+            If Len(InString) > 0 Then ReadSettings(InString)
         End Sub
 
         Friend Sub LoadParms(ByVal InString As String)
