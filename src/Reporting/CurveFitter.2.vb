@@ -82,7 +82,7 @@ Partial Friend NotInheritable Class CurveFitter
         BoundLower = New Double(ColumnCount) {}
         FitSettings.FPT.Beta = New Double(ColumnCount) {}
         ParamStart = New Double(ColumnCount) {}
-        FitSettings.FPT.FixedBound = New Double(ColumnCount) {}
+        FitSettings.FPT.FixedBound = New Integer(ColumnCount) {}
         UpperBound = New Double(ColumnCount) {}
         BoundLower = New Double(ColumnCount) {}
         ModelNames(1) = StringTable.GetString(924253)
@@ -225,7 +225,7 @@ Partial Friend NotInheritable Class CurveFitter
         ' These are allocated again so the fit starts from zero-filled arrays.
         FitSettings.FPT.Beta = New Double(ColumnCount) {}
         ParamStart = New Double(ColumnCount) {}
-        FitSettings.FPT.FixedBound = New Double(ColumnCount) {}
+        FitSettings.FPT.FixedBound = New Integer(ColumnCount) {}
 
         CharCountA = 2
         ' The slots are 1-based. Slot 1 holds the X variable and slot 2 holds Y.
