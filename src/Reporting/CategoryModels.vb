@@ -278,43 +278,6 @@ Partial Module CategoryModels
         Dim ce00ee8455c140746115b80825a0023ac As Double
     End Structure
 
-    <Serializable()> Structure InputRecordType
-        Dim Count1 As Double
-        Dim Count11 As Double
-        Dim Count12 As Double
-        Dim Count2 As Double
-        Dim Count21 As Double
-        Dim Count22 As Double
-        Dim EffectiveAlpha As Double
-        Dim GrandTotal As Double
-        Dim Kappa As Double
-        Dim LowerCount As Integer
-        Dim MaxN As Double
-        Dim N11 As Double
-        Dim N12 As Double
-        Dim N21 As Double
-        Dim N22 As Double
-        Dim nn As Double
-        Dim NumDiff As Integer
-        Dim Other1 As Double
-        Dim Other2 As Double
-        Dim p1hatcc As Double
-        Dim p1hatex As Double
-        Dim p1hatnc As Double
-        Dim p1hatno As Double
-        Dim Psi As Integer
-        Dim Row1Total As Double
-        Dim Row2Total As Double
-        Dim Total As Double
-        Dim Total1 As Double
-        Dim Total2 As Double
-        Dim UpperCount As Integer
-        Dim vSampleFreq1 As Double
-        Dim vSampleFreq2 As Double
-        Dim vSampleProp1 As Double
-        Dim vSampleProp2 As Double
-    End Structure
-
     <Serializable()> Structure IntervalOptionType
         Dim Active As Integer
         Dim CI As ConfidenceLimits.ConLimType
@@ -709,7 +672,7 @@ Partial Module CategoryModels
         Dim c23782498bba95cec0c8d5e38b5318831 As Integer
         Dim c2cc7103d59b7f98b50c889bb99eb3998 As Integer
         Dim c324b5a93a2823916d1fb6ead8e773191 As Integer
-        Dim c3f6f3f3a06c141041dcca45a14c35ada() As Integer
+        Dim c3f6f3f3a06c141041dcca45a14c35ada() As PrintRecords.StatResult
         Dim c40264372bdfef5e36352a1746a609764 As Integer
         Dim c40ad80a7ba67d7e4a881062ac5852001 As Integer
         Dim c4769fc3994d145c5477fba2c19b6af88 As Integer
@@ -1106,7 +1069,7 @@ Partial Module CategoryModels
         Dim HypothesisLabel As String
         Dim IAdj As Integer
         Dim InputDelta As Integer
-        Dim InputRecord As InputRecordType
+        Dim InputRecord As SectionVariable.P2TableType
         Dim IntRateDiff As IntervalOptionType
         Dim Iterations As Integer
         Dim Kappa As Double
@@ -1180,7 +1143,7 @@ Partial Module CategoryModels
         Dim OddsLimitA As ConfidenceLimits.ConLimType
         Dim OddsLimitB As ConfidenceLimits.ConLimType
         Dim OddsMargin As Double
-        Dim OddsRatio As Double
+        Dim OddsRatio As IntervalOptionType
         Dim OddsTest1 As Double
         Dim OddsTest2 As Double
         Dim OnetoTwoClrs As Double
