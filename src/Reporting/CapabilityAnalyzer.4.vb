@@ -10,8 +10,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     ''' </summary>
     Private Sub BuildXbarChart()
 
-        Call ApplyRowStop(_chartParams.RowStop, _chartParams.CalcRows)
-        Call ApplyRowStop(_chartParams.RowStop, _chartParams.ChartRows)
+        Call ControlChartRules.SetRowRange(_chartParams.RowStop, _chartParams.CalcRows)
+        Call ControlChartRules.SetRowRange(_chartParams.RowStop, _chartParams.ChartRows)
 
         ' The span read is the union of the calculation and chart rows. Calc rows 10..50 with
         ' chart rows 1..40 give First 1 and Last 50.

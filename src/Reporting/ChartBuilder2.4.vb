@@ -9,8 +9,8 @@ Namespace Reporting
         Private Sub ComputeXbarStatistics()
             Dim curSeg, k, kk, i As Integer
 
-            Call ResolveRowRange(ChartParams.RowStop, ChartParams.CalcRows)
-            Call ResolveRowRange(ChartParams.RowStop, ChartParams.ChartRows)
+            Call ControlChartRules.SetRowRange(ChartParams.RowStop, ChartParams.CalcRows)
+            Call ControlChartRules.SetRowRange(ChartParams.RowStop, ChartParams.ChartRows)
             ' First and Last become the union of the calculation rows and the chart rows, so rows
             ' that are charted but not used in the calculation are still read.
             ChartParams.First = ChartParams.CalcRows.First

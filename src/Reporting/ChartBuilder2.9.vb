@@ -191,7 +191,7 @@ Namespace Reporting
                     If SampleIndex = Math.Abs(XBars(Column).Segment) Then
 
                         'Find runs and zone exceptions (set variables only if Changed <> 0)
-                        EvaluateRules(SampleIndex, Column, Cluster, ChartParams, _meanTable, Plane, Matrix, Grid, XBars, Routes, Panel)
+                        ControlChartRules.ApplyChartRules(SampleIndex, Column, Cluster, ChartParams, _meanTable, Plane, Matrix, Grid, XBars, Routes, Panel)
 
                         'Look for a run. Find out exactly for how many observations the run held.
                         For Index1 = 1 To Sample

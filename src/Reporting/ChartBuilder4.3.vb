@@ -2,8 +2,8 @@ Namespace Reporting
 Partial Friend NotInheritable Class ChartBuilder4
 
 	Private Sub ComputeChartData()
-		LoadRowRange(QcParams.RowStop, QcParams.CalcRows)
-		LoadRowRange(QcParams.RowStop, QcParams.ChartRows)
+		ControlChartRules.SetRowRange(QcParams.RowStop, QcParams.CalcRows)
+		ControlChartRules.SetRowRange(QcParams.RowStop, QcParams.ChartRows)
 		QcParams.First = QcParams.CalcRows.First
 		QcParams.Last = QcParams.CalcRows.Last
 		If QcParams.ChartRows.Last > QcParams.Last Then QcParams.Last = QcParams.ChartRows.Last

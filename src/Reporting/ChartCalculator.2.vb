@@ -261,14 +261,11 @@ Namespace Reporting
                 AxialCount = AxialCount + 1 : End If
 
             If Parameters.StageType = 0 Then 'Then Constant xbar, constant sigma
-                ' The Global prefix is needed here. Inside namespace Reporting, the bare name
-                ' ChartCalculator would bind to this class rather than the root-namespace class
-                ' that holds these setters.
-                Global.ChartCalculator.SetFixedCenter(36, 37, 38, Parameters.FixedMeanInt, Parameters.fixedxbar, ResultItems)
-                Global.ChartCalculator.SetFixedSigma(AxialCount, 40, 41, MemberIndex, Parameters.FixedSigma, ResultItems)
+                ChartCalculator.SetFixedCenter(36, 37, 38, Parameters.FixedMeanInt, Parameters.fixedxbar, ResultItems)
+                ChartCalculator.SetFixedSigma(AxialCount, 40, 41, MemberIndex, Parameters.FixedSigma, ResultItems)
             Else 'Else Constant xbar, computed sigma
-                Global.ChartCalculator.SetComputedLimits(1, 36, 37, 38, Parameters.FixedMeanInt, Xcoordinates, LayerIndex, HeaderRows, ResultItems)
-                Global.ChartCalculator.SetComputedLimits(2, AxialCount, 40, 41, MemberIndex, Ycoordinates, LayerIndex, FooterRows, ResultItems)
+                ChartCalculator.SetComputedLimits(1, 36, 37, 38, Parameters.FixedMeanInt, Xcoordinates, LayerIndex, HeaderRows, ResultItems)
+                ChartCalculator.SetComputedLimits(2, AxialCount, 40, 41, MemberIndex, Ycoordinates, LayerIndex, FooterRows, ResultItems)
             End If
 
             ' ColumnWidth and LineCount keep the first-pass center-line setting and AxialCount,

@@ -14,8 +14,8 @@ Namespace Reporting
             '-------------------------------------------------------------------------------
             '   Get number of calculation and chart segments.
             '-------------------------------------------------------------------------------
-            SetLastSegmentFirstLast(Parameters.RowStop, Parameters.CalcRows)
-            SetLastSegmentFirstLast(Parameters.RowStop, Parameters.ChartRows)
+            ControlChartRules.SetRowRange(Parameters.RowStop, Parameters.CalcRows)
+            ControlChartRules.SetRowRange(Parameters.RowStop, Parameters.ChartRows)
             Parameters.First = Parameters.CalcRows.First
             Parameters.Last = Parameters.CalcRows.Last
             If Parameters.ChartRows.Last > Parameters.Last Then Parameters.Last = Parameters.ChartRows.Last

@@ -171,7 +171,7 @@ Namespace Reporting
                     ' Every observation is scanned once per segment, and only those belonging to
                     ' the current segment are tested.
                     If LayoutRows = System.Math.Abs(Bars(CurrentIndex).Segment) Then     ' process series for segment 'LayoutRows' only
-                        Call GetRuns(LayoutRows, CurrentIndex, ColumnIndex, Parameters, StiffnessInverse, SigmaFactorTable, CenterTable, CenterTableAlt, Bars, ReinforcementIndices, Panel)
+                        Call ControlChartRules.ApplyChartRules(LayoutRows, CurrentIndex, ColumnIndex, Parameters, StiffnessInverse, SigmaFactorTable, CenterTable, CenterTableAlt, Bars, ReinforcementIndices, Panel)
 
                         ' The lowest-numbered rule that fired is the one recorded for the
                         ' observation.

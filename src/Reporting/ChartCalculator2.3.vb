@@ -8,8 +8,8 @@ Partial Friend NotInheritable Class ChartCalculator2
 		
 		Dim currseg, obsrow, semin As Integer
         With Parameters
-            ApplyRowStop(.RowStop, .CalcRows)
-            ApplyRowStop(.RowStop, .ChartRows)
+            ControlChartRules.SetRowRange(.RowStop, .CalcRows)
+            ControlChartRules.SetRowRange(.RowStop, .ChartRows)
 
             .First = .CalcRows.First
             .Last = .CalcRows.Last

@@ -2,8 +2,8 @@ Namespace Reporting
 Partial Friend NotInheritable Class ChartLimitCalculator
 
     Private Sub BuildChartData()
-        Call ResolveRowRange(Parameters.RowStop, Parameters.CalcRows)
-        Call ResolveRowRange(Parameters.RowStop, Parameters.ChartRows)
+        Call ControlChartRules.SetRowRange(Parameters.RowStop, Parameters.CalcRows)
+        Call ControlChartRules.SetRowRange(Parameters.RowStop, Parameters.ChartRows)
         ' The data read spans both the calculation rows and the chart rows, from the lower first
         ' row to the higher last row.
         Parameters.First = Parameters.CalcRows.First

@@ -176,7 +176,7 @@ Namespace Reporting
                     ' segment number still belongs to that segment.
                     If Row = Math.Abs(Subgroups(SubgroupIndex).Segment) Then
 
-                        Runs(Row, SubgroupIndex, Column, Parameters, MeanStdMatrix, ScaleMatrix, CenterMatrix, MeanMatrix, Subgroups, _plotBins, _panel)
+                        ControlChartRules.ApplyChartRules(Row, SubgroupIndex, Column, Parameters, MeanStdMatrix, ScaleMatrix, CenterMatrix, MeanMatrix, Subgroups, _plotBins, _panel)
                         ' Exit For keeps the lowest-numbered rule that fired. ChartType 1 records
                         ' it in Xruns, any other type in Rruns.
                         For _seriesCount = 1 To _tickCount

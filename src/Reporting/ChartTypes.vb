@@ -363,6 +363,7 @@ Partial Module ChartTypes
         Dim d3mc As Double
         Dim dsum() As Double
         Dim Ewma As Double
+        Dim EwmaAdjustment As Double
         Dim EwmaFactor As Double
         Dim EwmaFirstFlag As Integer
         Dim f1mc As Double
@@ -484,6 +485,7 @@ Partial Module ChartTypes
         Dim xewmamax As Double
         Dim xewmamin As Double
         Dim XSigma() As Double
+        Dim yLastHold As Double
         Dim zlower() As Object
         Dim ztarget() As Object
         Dim zupper() As Object

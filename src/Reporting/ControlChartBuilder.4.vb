@@ -3,8 +3,8 @@ Partial Friend NotInheritable Class ControlChartBuilder
 
 	Private Sub BuildChart()
 		' The row stop is applied to both row sets before the working span is taken.
-		ApplyRowStop(Parameters.RowStop, Parameters.CalcRows)
-		ApplyRowStop(Parameters.RowStop, Parameters.ChartRows)
+		ControlChartRules.SetRowRange(Parameters.RowStop, Parameters.CalcRows)
+		ControlChartRules.SetRowRange(Parameters.RowStop, Parameters.ChartRows)
 
 		' The working span covers both the calculation rows and the chart rows.
 		Parameters.First = Parameters.CalcRows.First

@@ -166,7 +166,7 @@ Module ControlChartRules
    'end  within regress Xbar Segments
    '-----------------------------------------------------------------------------------------------------
    ' Start Scan Estimate Znorms
-   Public Sub ApplyChartRules(ByRef segment As Integer, ByRef row As Integer, ByRef column As Integer, ByRef parms As ChartTypes.QcParmsType, ByRef centers(,) As Double, ByRef sigmas(,) As Double, ByRef rangeCenters(,) As Double, ByRef sdCenters(,) As Double, ByRef xbars() As ChartTypes.Xbartype, ByRef flags() As Integer, ByRef panel As FENBEFEN.PanelFrm)
+   Public Sub ApplyChartRules(ByRef segment As Integer, ByRef row As Integer, ByRef column As Integer, ByRef parms As ChartTypes.QCXbarParmsType, ByRef centers(,) As Double, ByRef sigmas(,) As Double, ByRef rangeCenters(,) As Double, ByRef sdCenters(,) As Double, ByRef xbars() As ChartTypes.Xbartype, ByRef flags() As Integer, ByRef panel As FENBEFEN.PanelFrm)
       Dim lower3 As Double, upper3 As Double, lower2 As Double, upper2 As Double, center As Double, lower1 As Double, upper1 As Double, maCount As Double
       Dim stepIndex As Integer, countUp As Integer, countDown As Integer, pos As Integer, idx As Integer, limitWidth As Double
       Dim k As Integer, sigma As Double
