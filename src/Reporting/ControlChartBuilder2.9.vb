@@ -139,7 +139,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 					End With
 				End If
 				If Phase = Math.Abs(XbarTypes(TrialCount).Segment) Then
-					EvaluateRules(Phase, TrialCount, _columnIndex, _chartParams, GridK, GridG, GridA, GridD, XbarTypes, Periods, _panel)
+					ControlChartRules.ApplyChartRules(Phase, TrialCount, _columnIndex, _chartParams, GridK, GridG, GridA, GridD, XbarTypes, Periods, _panel)
 					' Only the lowest-numbered rule that fired is recorded.
 					For PageNumber = 1 To Digits
 						If Periods(PageNumber) <> 0 Then

@@ -55,7 +55,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                 ' The segment is compared by absolute value, so a negative segment number still
                 ' belongs to that subgroup.
                 If _currentSubgroup = Math.Abs(_xbarPoints(_currentIndex).Segment) Then
-                    EvaluateRules(_currentSubgroup, _currentIndex, _chartKind, _chartParams, _fixedMeanValues, _auxiliaryValues, _centerMatrix, _altCenterMatrix, _xbarPoints, _scatterCodes, _panelForm)
+                    ControlChartRules.ApplyChartRules(_currentSubgroup, _currentIndex, _chartKind, _chartParams, _fixedMeanValues, _auxiliaryValues, _centerMatrix, _altCenterMatrix, _xbarPoints, _scatterCodes, _panelForm)
 
                     For _rawDataIndex = 1 To _rulerSegments
 

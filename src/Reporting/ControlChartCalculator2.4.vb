@@ -7,8 +7,8 @@ Partial Friend NotInheritable Class ControlChartCalculator2
    ''' CUSUM steps. On bad input it sets _errorMessage and exits early.
    ''' </summary>
    Private Sub CalculateChartData()
-      Call BuildRowSegments(_chartParams.RowStop, _chartParams.CalcRows)
-      Call BuildRowSegments(_chartParams.RowStop, _chartParams.ChartRows)
+      Call ControlChartRules.SetRowRange(_chartParams.RowStop, _chartParams.CalcRows)
+      Call ControlChartRules.SetRowRange(_chartParams.RowStop, _chartParams.ChartRows)
       ' First and Last span the union of the calc rows and the chart rows, so every row needed by
       ' either one is read.
       _chartParams.First = _chartParams.CalcRows.First
@@ -71,22 +71,22 @@ Partial Friend NotInheritable Class ControlChartCalculator2
       _chartParams.cl3upper = New Double(_segmentCount2) {}
       _chartParams.cl4lower = New Double(_segmentCount2) {}
       _chartParams.cl4upper = New Double(_segmentCount2) {}
-      _chartParams.PrcntUs = New Object(_segmentCount2) {}
-      _chartParams.PrcntLs = New Object(_segmentCount2) {}
+      _chartParams.PrcntUs = New Double(_segmentCount2) {}
+      _chartParams.PrcntLs = New Double(_segmentCount2) {}
       _chartParams.bin = New ChartTypes.LimitsType(_segmentCount2, 7) {}
       _chartParams.bincount = New Double(_segmentCount2, 7) {}
-      _chartParams.cpk1 = New Object(_segmentCount2) {}
-      _chartParams.cpk2 = New Object(_segmentCount2) {}
-      _chartParams.cpk = New Object(_segmentCount2) {}
-      _chartParams.CP = New Object(_segmentCount2) {}
+      _chartParams.cpk1 = New Double(_segmentCount2) {}
+      _chartParams.cpk2 = New Double(_segmentCount2) {}
+      _chartParams.cpk = New Double(_segmentCount2) {}
+      _chartParams.CP = New Double(_segmentCount2) {}
       _chartParams.ztarget = New Object(_segmentCount2) {}
       _chartParams.zlower = New Object(_segmentCount2) {}
       _chartParams.zupper = New Object(_segmentCount2) {}
-      _chartParams.cpLower = New Object(_segmentCount2) {}
-      _chartParams.cpUpper = New Object(_segmentCount2) {}
-      _chartParams.cpkLower = New Object(_segmentCount2) {}
-      _chartParams.cpkUpper = New Object(_segmentCount2) {}
-      _chartParams.Freq = New Integer(_segmentCount2, 10) {}
+      _chartParams.cpLower = New Double(_segmentCount2) {}
+      _chartParams.cpUpper = New Double(_segmentCount2) {}
+      _chartParams.cpkLower = New Double(_segmentCount2) {}
+      _chartParams.cpkUpper = New Double(_segmentCount2) {}
+      _chartParams.Freq = New Double(_segmentCount2, 10) {}
       _chartParams.xbarLow = New Double(_segmentCount2) {}
       _chartParams.xbarUp = New Double(_segmentCount2) {}
       _chartParams.sbarLow = New Double(_segmentCount2) {}
