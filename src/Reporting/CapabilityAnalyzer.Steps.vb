@@ -11,5 +11,10 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
         Return ControlChartRules.KeepsRow(row, _chartParams)
     End Function
 
+    ''' <summary>The rulers the report's tables use (slots 1 to 20), set after the document is reset.</summary>
+    Private Sub PrepareReport()
+        ReportPrinter.SetStandardRulers(_rulers, 20)
+    End Sub
+
 End Class
 End Namespace

@@ -6,5 +6,10 @@ Partial Friend NotInheritable Class ChartBuilder2
         Return ControlChartRules.KeepsRow(row, ChartParams)
     End Function
 
+    ''' <summary>The rulers the report's tables use (slots 1 to 15), set after the document is reset.</summary>
+    Private Sub WriteRunTitles()
+        ReportPrinter.SetStandardRulers(RulerItems, 15)
+    End Sub
+
 End Class
 End Namespace

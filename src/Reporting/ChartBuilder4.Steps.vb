@@ -6,5 +6,10 @@ Partial Friend NotInheritable Class ChartBuilder4
         Return ControlChartRules.KeepsRow(row, QcParams)
     End Function
 
+    ''' <summary>The rulers the report's tables use (slots 1 to 8), set after the document is reset.</summary>
+    Private Sub ResetChartState()
+        ReportPrinter.SetStandardRulers(RulerItems, 8)
+    End Sub
+
 End Class
 End Namespace

@@ -11,5 +11,10 @@ Partial Friend NotInheritable Class ChartCalculator
         Return ControlChartRules.KeepsRow(row, Parameters)
     End Function
 
+    ''' <summary>The rulers the report's tables use (slots 1 to 15), set after the document is reset.</summary>
+    Private Sub PrepareReport()
+        ReportPrinter.SetStandardRulers(_rulers, 15)
+    End Sub
+
 End Class
 End Namespace

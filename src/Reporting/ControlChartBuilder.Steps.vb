@@ -6,5 +6,10 @@ Partial Friend NotInheritable Class ControlChartBuilder
         Return ControlChartRules.KeepsRow(row, Parameters)
     End Function
 
+    ''' <summary>The rulers the report's tables use (slots 1 to 15), set after the document is reset.</summary>
+    Private Sub PrepareRows()
+        ReportPrinter.SetStandardRulers(Rulers, 15)
+    End Sub
+
 End Class
 End Namespace

@@ -6,5 +6,10 @@ Partial Friend NotInheritable Class ControlChartBuilder2
         Return ControlChartRules.KeepsRow(row, _chartParams)
     End Function
 
+    ''' <summary>The rulers the report's tables use (slots 1 to 15), set after the document is reset.</summary>
+    Private Sub PrepareReport()
+        ReportPrinter.SetStandardRulers(_rulers, 15)
+    End Sub
+
 End Class
 End Namespace

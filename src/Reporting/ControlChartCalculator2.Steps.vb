@@ -11,5 +11,10 @@ Partial Friend NotInheritable Class ControlChartCalculator2
         Return ControlChartRules.KeepsRow(row, _chartParams)
     End Function
 
+    ''' <summary>The rulers the report's tables use (slots 1 to 15), set after the document is reset.</summary>
+    Private Sub BuildReportHeader()
+        ReportPrinter.SetStandardRulers(_rulers, 15)
+    End Sub
+
 End Class
 End Namespace
