@@ -63,10 +63,10 @@ Partial Module EigenSolver
         Next i
         Call UpdateBounds(NumCont, m, FaSto, c, qq, qc)
         If _parameters.IFact <> 2 Then
-            Call FndRt(NumeroVar, t, c, qq, qc, Fact3, CCFF, CCFI)
+            Call FindRoot(NumeroVar, t, c, qq, qc, Fact3, CCFF, CCFI)
             EffeS = Fact3
         Else
-            Call FndRt(3, t, c, qq, qc, Fact3, CCFF, CCFI)
+            Call FindRoot(3, t, c, qq, qc, Fact3, CCFF, CCFI)
             EffeS = Fact3
         End If
     End Sub
@@ -96,7 +96,7 @@ Partial Module EigenSolver
                 SVPROD(i + _parameters.PD) = -(Col - temp) * _parameters.C(1)
             Next i
             NumV3 = _parameters.PD + _parameters.PD
-            DOMNOR(NumV3, SVPROD, AUXFI, _parameters.Precision)
+            UpperTailProbabilities(NumV3, SVPROD, AUXFI, _parameters.Precision)
             L1 = 0.0
             For i = 1 To _parameters.PD
                 L1 = L1 + ((AUXFI(i) - AUXFI(i + _parameters.PD)) ^ m1 * _parameters.Wh(i))
@@ -117,7 +117,7 @@ Partial Module EigenSolver
                     Col = _parameters.A(Tra) * _parameters.ZH(i)
                     SVPROD(i) = -(Col + temp) * _parameters.C(Tra)
                 Next i
-                DOMNOR(_parameters.PD, SVPROD, AUXX, _parameters.Precision)
+                UpperTailProbabilities(_parameters.PD, SVPROD, AUXX, _parameters.Precision)
                 For i = 1 To _parameters.PD
                     Integrando(i) = Integrando(i) * AUXX(i)
                 Next i
@@ -157,7 +157,7 @@ Partial Module EigenSolver
                     SVPROD(j + 1) = -(Col + QW + temp) * _parameters.C(Tra)
                     SVPROD(j + NumV3 + 1) = -(Col + QW - temp) * _parameters.C(Tra)
                 Next j
-                DOMNOR(NumLim, SVPROD, AUXX, _parameters.Precision)
+                UpperTailProbabilities(NumLim, SVPROD, AUXX, _parameters.Precision)
                 For i = 1 To NumV3
                     Integrando(i) = Integrando(i) * (AUXX(i) - AUXX(i + NumV3))
                 Next i
@@ -185,7 +185,7 @@ Partial Module EigenSolver
                     SVPROD(i + _parameters.PD) = -(Col - temp) * _parameters.C(Tra)
                 Next i
                 NumV3 = _parameters.PD + _parameters.PD
-                DOMNOR(NumV3, SVPROD, AUXX, _parameters.Precision)
+                UpperTailProbabilities(NumV3, SVPROD, AUXX, _parameters.Precision)
                 For i = 1 To _parameters.PD
                     Integrando(i) = Integrando(i) * (AUXX(i) - AUXX(i + _parameters.PD))
                 Next i
