@@ -2,6 +2,33 @@ Namespace Reporting
 	Partial Class ModelSolver
 
 		''' <summary>
+		''' Reads the prior ratios of groupCount groups from text, a list of positive numbers, into
+		''' ratios(1..groupCount), scaled to add up to 1; an empty list gives equal ratios. A list of
+		''' another length or with a value that is not positive leaves errorMessage set to the list.
+		''' </summary>
+		Friend Shared Sub WriteRatios(ByVal text As String, ByVal groupCount As Integer, ByRef ratios() As Double, ByRef errorMessage As String)
+			Dim parts() As String = Nothing
+			Dim count As Integer = StringSplitter.SplitFields(Trim(text), parts)
+			ReDim ratios(groupCount)
+			Dim total As Double = 0
+			For g As Integer = 1 To groupCount
+				If count = 0 Then
+					ratios(g) = 1
+				ElseIf count = groupCount AndAlso IsNumeric(parts(g)) Then
+					ratios(g) = MathHelper.ReadDouble(parts(g))
+				End If
+				If ratios(g) <= 0 Then
+					errorMessage = text
+					Exit Sub
+				End If
+				total += ratios(g)
+			Next
+			For g As Integer = 1 To groupCount
+				ratios(g) /= total
+			Next
+		End Sub
+
+		''' <summary>
 		''' Writes the term list of a generated design into names (the numerator or the denominator
 		''' list, names(1, design)). newDesign 1 counts a new design first; 0 writes the other part of
 		''' the design just counted. The terms are the polynomial of degree termNumber: type 1 in

@@ -7,7 +7,11 @@ Partial Friend NotInheritable Class PlotBuilder
 	''' the decimals of the horizontal and vertical tick labels the report asks for.
 	''' </summary>
 	Friend Shared Sub SetupPlot(ByRef index As Integer, ByRef plots() As ScatterPlots.ScatterPlotType, ByRef plotIn As ReportTypes.ScatPlotInType, ByRef cells() As ReportTypes.CellRecord, ByRef axisSettings As ReportTypes.AxisSettingsType)
-		PlotWriter2.InitializePlot(plots(index), axisSettings.PlotTitle, axisSettings.XAxisTitle, axisSettings.YAxisTitle)
+		Dim sp As ScatterPlots.SpInParmsType
+		sp.Labels.T = axisSettings.PlotTitle
+		sp.Labels.X = axisSettings.XAxisTitle
+		sp.Labels.Y = axisSettings.YAxisTitle
+		plots(index) = PlotWriter2.NewPlot(sp, 0, 1, 0, 1)
 		plots(index).Axis(3).Ref.DecimalsIn = plotIn.hdecimals
 		plots(index).Axis(0).Ref.DecimalsIn = plotIn.vdecimals
 	End Sub
