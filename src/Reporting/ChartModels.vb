@@ -93,7 +93,6 @@ Partial Module ChartModels
     ''' </summary>
     <Serializable()> Structure ChartData
         Dim CategoryCount As Integer
-        Dim CategoryCounts() As Integer
         Dim CenterChoice As Integer
         Dim CenterText As String
         Dim CenterValue As Double
@@ -101,7 +100,6 @@ Partial Module ChartModels
         Dim ColumnNames() As String
         Dim Count As Integer
         Dim DesignText As String
-        Dim Differences() As Integer
         Dim DirectionCount As Integer
         Dim Directions() As Integer
         Dim DroppedCount As Integer
@@ -112,7 +110,6 @@ Partial Module ChartModels
         Dim FirstGroupType As Integer
         Dim FirstValue As Double
         Dim FirstValueB As Double
-        Dim GroupCount As Integer
         Dim GroupCounts() As Integer
         Dim GroupCountsB() As Integer
         Dim GroupNames() As String
@@ -130,10 +127,10 @@ Partial Module ChartModels
         Dim Median As Double
         Dim MinimumRuns As Double
         Dim Mode As Double
+        Dim ModeValue As Double
         Dim PrimaryFooter1 As Double
         Dim PrimaryFooter2 As Double
         Dim PrimaryFooter3 As Double
-        Dim ReportMode As Integer
         Dim ResponseVariable As String
         Dim RowCount As Integer
         Dim RowNames() As String
@@ -155,8 +152,6 @@ Partial Module ChartModels
         Dim SecondSuffix As String
         Dim SecondValue As Double
         Dim SecondValueB As Double
-        Dim Sequence() As Integer
-        Dim SignCount As Integer
         Dim Signs() As Integer
         Dim Statistic As Double
         Dim SubType As Integer
@@ -170,7 +165,6 @@ Partial Module ChartModels
         Dim TotalCount As Integer
         Dim TotalCountB As Integer
         Dim TotalRows As Integer
-        Dim UpDownCount As Integer
         Dim UpDownExpectedRuns As Double
         Dim UpDownLongestRun As Integer
         Dim UpDownLongestRunCategory As Integer

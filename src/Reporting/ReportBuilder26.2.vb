@@ -9,7 +9,7 @@ Namespace Reporting
                 _reportName = StringTable.GetString(49370) + _statistics.VariableLabel + StringTable.GetString(36888)
             End If
 
-            Select Case _statistics.ReportMode
+            Select Case _statistics.Mode
                 Case ChartModels.ScaleMode.Full
                     ComputeStatistics(varIndex)
                     ' An empty column stops the work here, so ComputeStatistic never runs on
@@ -41,9 +41,9 @@ Namespace Reporting
             _statistics.RowsUsed = 0
             ReDim _statistics.Values(_statistics.RowCount)
             _dataValue.InternalType = FENBEFEN.Enums._InternalType.Numeric
-            _statistics.GroupCount = 2
+            _statistics.CategoryCount = 2
             ' Index 1 counts values above the centre, and index 2 counts values below it.
-            ReDim _statistics.GroupCounts(_statistics.GroupCount)
+            ReDim _statistics.GroupCounts(_statistics.CategoryCount)
             For row = 1 To _statistics.RowCount
                 ' Every 1000 rows the UI gets a chance to update and a progress note is written.
                 If row Mod 1000 = 0 Then
@@ -88,7 +88,7 @@ Namespace Reporting
                     ' becomes the mode. maxRun starts at 0, so the first value always sets a mode.
                     If runLength >= maxRun Then
                         maxRun = runLength
-                        _statistics.Mode = lastValue
+                        _statistics.ModeValue = lastValue
                     End If
                 Next
                 ReDim _statistics.Signs(_statistics.Count)
@@ -106,9 +106,9 @@ Namespace Reporting
                         End With
 
                     Case ChartModels.CenterType.Mode
-                        _statistics.CenterValue = _statistics.Mode
+                        _statistics.CenterValue = _statistics.ModeValue
                         With _statistics
-                            .CenterText = ValueFormatter.FormatValue(_statistics.Mode, _modeFormat)
+                            .CenterText = ValueFormatter.FormatValue(_statistics.ModeValue, _modeFormat)
                         End With
 
                     Case ChartModels.CenterType.UserValue
@@ -120,40 +120,40 @@ Namespace Reporting
                 ' left without a sign, so SignCount ends as Count - DroppedCount.
                 _statistics.TieCount = 0
                 _statistics.DroppedCount = 0
-                _statistics.SignCount = 0
+                _statistics.TotalCount = 0
                 For obs = 1 To _statistics.Count
                     ' Values are compared with the centre exactly, so only identical values count
                     ' as ties.
                     If _statistics.Values(obs) > _statistics.CenterValue Then
-                        _statistics.SignCount = _statistics.SignCount + 1
+                        _statistics.TotalCount = _statistics.TotalCount + 1
                         _statistics.GroupCounts(1) = _statistics.GroupCounts(1) + 1
-                        _statistics.Signs(_statistics.SignCount) = 1
+                        _statistics.Signs(_statistics.TotalCount) = 1
                     ElseIf _statistics.Values(obs) < _statistics.CenterValue Then
-                        _statistics.SignCount = _statistics.SignCount + 1
+                        _statistics.TotalCount = _statistics.TotalCount + 1
                         _statistics.GroupCounts(2) = _statistics.GroupCounts(2) + 1
-                        _statistics.Signs(_statistics.SignCount) = 2
+                        _statistics.Signs(_statistics.TotalCount) = 2
                     ElseIf _statistics.Values(obs) = _statistics.CenterValue Then
                         _statistics.TieCount = _statistics.TieCount + 1
                         Select Case _statistics.TieOption
                             Case ChartModels.TieHandling.Positive
-                                _statistics.SignCount = _statistics.SignCount + 1
+                                _statistics.TotalCount = _statistics.TotalCount + 1
                                 _statistics.GroupCounts(1) = _statistics.GroupCounts(1) + 1
-                                _statistics.Signs(_statistics.SignCount) = 1
+                                _statistics.Signs(_statistics.TotalCount) = 1
                             Case ChartModels.TieHandling.Negative
-                                _statistics.SignCount = _statistics.SignCount + 1
+                                _statistics.TotalCount = _statistics.TotalCount + 1
                                 _statistics.GroupCounts(2) = _statistics.GroupCounts(2) + 1
-                                _statistics.Signs(_statistics.SignCount) = 2
+                                _statistics.Signs(_statistics.TotalCount) = 2
                             Case ChartModels.TieHandling.Previous
                                 ' A tie with no earlier sign has nothing to copy, so it is
                                 ' dropped.
-                                If _statistics.SignCount > 0 Then
-                                    _statistics.SignCount = _statistics.SignCount + 1
+                                If _statistics.TotalCount > 0 Then
+                                    _statistics.TotalCount = _statistics.TotalCount + 1
                                     ' Sign codes 1 and 2 double as GroupCounts indexes, so a
                                     ' copied tie adds to the group of the sign before it. With
                                     ' centre 5, the values 7, 5, 3 give signs 1, 1, 2 and group
                                     ' counts 2 and 1.
-                                    _statistics.Signs(_statistics.SignCount) = _statistics.Signs(_statistics.SignCount - 1)
-                                    _statistics.GroupCounts(_statistics.Signs(_statistics.SignCount)) = _statistics.GroupCounts(_statistics.Signs(_statistics.SignCount)) + 1
+                                    _statistics.Signs(_statistics.TotalCount) = _statistics.Signs(_statistics.TotalCount - 1)
+                                    _statistics.GroupCounts(_statistics.Signs(_statistics.TotalCount)) = _statistics.GroupCounts(_statistics.Signs(_statistics.TotalCount)) + 1
                                 Else
                                     _statistics.DroppedCount = _statistics.DroppedCount + 1
                                 End If
@@ -162,7 +162,7 @@ Namespace Reporting
                         End Select
                     End If
                 Next
-                ReDim Preserve _statistics.Signs(_statistics.SignCount)
+                ReDim Preserve _statistics.Signs(_statistics.TotalCount)
                 ' n values give at most n - 1 directions between neighbours.
                 ReDim _statistics.Directions(_statistics.Count - 1)
                 _statistics.RunTieCount = 0

@@ -7,15 +7,15 @@ Partial Friend NotInheritable Class ReportBuilder26
     Private Sub InitializeCounts()
 
         'Runs up and down
-        If _statistics.UpDownCount > 0 Then
+        If _statistics.DirectionCount > 0 Then
             ' One run means every difference has the same direction.
             _statistics.UpDownMinimumRuns = 1
-            _statistics.UpDownMaximumRuns = _statistics.UpDownCount - 1
+            _statistics.UpDownMaximumRuns = _statistics.DirectionCount - 1
             ' Ten values give (20 - 1)/3, about 6.33.
-            _statistics.UpDownExpectedRuns = (2 * _statistics.UpDownCount - 1) / 3
+            _statistics.UpDownExpectedRuns = (2 * _statistics.DirectionCount - 1) / 3
             ' UpDownCount values yield UpDownCount - 1 differences, so that is the sequence length
             ' passed.
-            CountingHelpers.CountRuns(_statistics.UpDownCount - 1, _statistics.CategoryCount, _statistics.Differences, _statistics.UpDownRunCount, _statistics.UpDownLongestRun, _statistics.UpDownLongestRunStart, _statistics.UpDownLongestRunCategory, _statistics.UpDownMaxRunLength, _statistics.UpDownRunLengthCounts, _statistics.UpDownRunLengthTotal)
+            CountingHelpers.CountRuns(_statistics.DirectionCount - 1, _statistics.CategoryCount, _statistics.Directions, _statistics.UpDownRunCount, _statistics.UpDownLongestRun, _statistics.UpDownLongestRunStart, _statistics.UpDownLongestRunCategory, _statistics.UpDownMaxRunLength, _statistics.UpDownRunLengthCounts, _statistics.UpDownRunLengthTotal)
         End If
 
     End Sub
@@ -33,15 +33,15 @@ Partial Friend NotInheritable Class ReportBuilder26
                     _statistics.MinimumRuns = 2
                     ' Equal counts can alternate all the way through, so every value starts a new
                     ' run; for example 4 and 4 give 8.
-                    If _statistics.CategoryCounts(1) = _statistics.CategoryCounts(2) Then
+                    If _statistics.GroupCounts(1) = _statistics.GroupCounts(2) Then
                         _statistics.MaximumRuns = _statistics.TotalCount
                     Else
                         ' The larger category can wrap the smaller at most once on each side; for
                         ' example counts 3 and 5 give 2*3+1 = 7.
-                        _statistics.MaximumRuns = 2 * Math.Min(_statistics.CategoryCounts(1), _statistics.CategoryCounts(2)) + 1
+                        _statistics.MaximumRuns = 2 * Math.Min(_statistics.GroupCounts(1), _statistics.GroupCounts(2)) + 1
                     End If
                     ' Counts 3 and 5 give 2*3*5/8 + 1 = 4.75.
-                    _statistics.ExpectedRuns = 2 * _statistics.CategoryCounts(1) * _statistics.CategoryCounts(2) / _statistics.TotalCount + 1
+                    _statistics.ExpectedRuns = 2 * _statistics.GroupCounts(1) * _statistics.GroupCounts(2) / _statistics.TotalCount + 1
 
                 Case CountingHelpers.ReportKind.Appendix
                     'Several categories
@@ -53,7 +53,7 @@ Partial Friend NotInheritable Class ReportBuilder26
                     Dim i, j, m, n As Integer
 
                     For i = 1 To _statistics.CategoryCount
-                        sortedCounts(i) = _statistics.CategoryCounts(i)
+                        sortedCounts(i) = _statistics.GroupCounts(i)
                     Next
 
                     ArraySorter.Sort(_statistics.CategoryCount, sortedCounts)
@@ -78,7 +78,7 @@ Partial Friend NotInheritable Class ReportBuilder26
 
                     sumOfSquares = 0
                     For n = 1 To _statistics.CategoryCount
-                        sumOfSquares += _statistics.CategoryCounts(n) ^ 2
+                        sumOfSquares += _statistics.GroupCounts(n) ^ 2
                     Next
 
                     ' Counts 2,3,5 give (10*11 - 38)/10 = 7.2. For two categories this equals the
@@ -87,7 +87,7 @@ Partial Friend NotInheritable Class ReportBuilder26
 
             End Select
 
-            CountingHelpers.CountRuns(_statistics.TotalCount, _statistics.CategoryCount, _statistics.Sequence, _statistics.RunCount, _statistics.LongestRun, _statistics.LongestRunStart, _statistics.LongestRunCategory, _statistics.MaxRunLength, _statistics.RunLengthCounts, _statistics.RunLengthTotal)
+            CountingHelpers.CountRuns(_statistics.TotalCount, _statistics.CategoryCount, _statistics.Signs, _statistics.RunCount, _statistics.LongestRun, _statistics.LongestRunStart, _statistics.LongestRunCategory, _statistics.MaxRunLength, _statistics.RunLengthCounts, _statistics.RunLengthTotal)
 
         End If
 
@@ -144,8 +144,8 @@ Partial Friend NotInheritable Class ReportBuilder26
                 If .ShowFlag <> 0 Then
                     .Count = _statistics.TotalCount
                     ' The clone gives each record its own array, so later changes to
-                    ' _statistics.CategoryCounts do not reach it.
-                    .CategoryCounts = DirectCast(_statistics.CategoryCounts.Clone(), Integer())
+                    ' _statistics.GroupCounts do not reach it.
+                    .CategoryCounts = DirectCast(_statistics.GroupCounts.Clone(), Integer())
                     .RunCount = _statistics.RunCount
                     .ExpectedRuns = _statistics.ExpectedRuns
                     .MinimumRuns = _statistics.MinimumRuns
@@ -181,7 +181,7 @@ Partial Friend NotInheritable Class ReportBuilder26
         For upDownItem As CountingHelpers.ColumnIndex = CountingHelpers.ColumnIndex.Summary2 To CountingHelpers.ColumnIndex.Footer
             With _variableRecords(upDownItem)
                 If .ShowFlag <> 0 Then
-                    .Count = _statistics.UpDownCount
+                    .Count = _statistics.DirectionCount
                     .ExpectedRuns = _statistics.UpDownExpectedRuns
                     .MinimumRuns = _statistics.UpDownMinimumRuns
                     .MaximumRuns = _statistics.UpDownMaximumRuns

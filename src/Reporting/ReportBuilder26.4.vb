@@ -17,10 +17,10 @@ Namespace Reporting
                     rowCount = 17
                     kindText = StringTable.GetString(1284527)
                 Case ChartModels.ScaleMode.Body
-                    rowCount = 7 + _statistics.GroupCount
+                    rowCount = 7 + _statistics.CategoryCount
                     kindText = StringTable.GetString(1077045)
                 Case ChartModels.ScaleMode.Appendix
-                    rowCount = 7 + _statistics.GroupCount
+                    rowCount = 7 + _statistics.CategoryCount
                     kindText = StringTable.GetString(1284542)
             End Select
             ReDim cells(rowCount, 2)
@@ -78,17 +78,17 @@ Namespace Reporting
                     groupList = ""
                     ' The separator goes after every name except the last, so one group gives just
                     ' its name.
-                    For groupIndex = 1 To _statistics.GroupCount
-                        groupList = groupList & _statistics.GroupNames(groupIndex) & If(groupIndex < _statistics.GroupCount, StringTable.GetString(37148), "")
+                    For groupIndex = 1 To _statistics.CategoryCount
+                        groupList = groupList & _statistics.GroupNames(groupIndex) & If(groupIndex < _statistics.CategoryCount, StringTable.GetString(37148), "")
                     Next
                     ' The joined group list is wrapped at 65 characters so a long list does not
                     ' widen the value column.
-                    cells(row, labelColumn) = StringTable.GetString(1285387) : cells(row, valueColumn) = CStr(_statistics.GroupCount) & StringTable.GetString(963440) & ProgressReporter.WrapText(groupList, 65) & StringTable.GetString(36888) : row += 1
+                    cells(row, labelColumn) = StringTable.GetString(1285387) : cells(row, valueColumn) = CStr(_statistics.CategoryCount) & StringTable.GetString(963440) & ProgressReporter.WrapText(groupList, 65) & StringTable.GetString(36888) : row += 1
                     cells(row, labelColumn) = StringTable.GetString(1284596) : cells(row, valueColumn) = _statistics.ExcludedRows : row += 2
                     cells(row, labelColumn) = StringTable.GetString(1285422) : cells(row, valueColumn) = _statistics.TotalCount : row += 1
                     ' This writes one row per group after the fixed rows, filling the table
                     ' exactly to 7 + GroupCount.
-                    For groupIndex = 1 To _statistics.GroupCount
+                    For groupIndex = 1 To _statistics.CategoryCount
                         cells(row, labelColumn) = StringTable.GetString(1285497) & CStr(groupIndex) & StringTable.GetString(1285508) & _statistics.GroupNames(groupIndex) & StringTable.GetString(1285533) : cells(row, valueColumn) = StringTable.GetString(198178) & CStr(_statistics.GroupCounts(groupIndex)) & StringTable.GetString(963440) & ValueFormatter.FormatValue(_statistics.GroupCounts(groupIndex) / _statistics.TotalCount * 100.0#, _percentageFormat) & StringTable.GetString(920129) : row += 1
                     Next
             End Select

@@ -130,7 +130,7 @@ Partial Friend NotInheritable Class ReportBuilder26
                 ' follows, then the test statistic, then one statistic row per group. For example,
                 ' GroupCount = 3 gives 13: counts on rows 6 to 8, blank row 9, statistic on row
                 ' 10, group rows 11 to 13.
-                i = 7 + Me._statistics.GroupCount * 2
+                i = 7 + Me._statistics.CategoryCount * 2
                 Dim xlsTitles(i) As Object
                 ' Only column 1 of the second dimension is filled.
                 Dim xlsInputs(i, 1) As Object
@@ -154,7 +154,7 @@ Partial Friend NotInheritable Class ReportBuilder26
                 j = j + 1
                 ' i is reused here as the group counter. The arrays are already sized, and the
                 ' bound is not needed after this point.
-                For i = 1 To Me._statistics.GroupCount
+                For i = 1 To Me._statistics.CategoryCount
                     ' Group labels, counts and statistics are indexed from 1 to GroupCount.
                     xlsTitles(j) = StringTable.GetString(1286282) & i & StringTable.GetString(1286293) & Me._statistics.GroupLabels(i) & StringTable.GetString(1285533)
                     xlsInputs(j, 1) = StringTable.GetString(198178) & Me._statistics.GroupCounts(i) & StringTable.GetString(963440) & ValueFormatter.FormatValue(Me._statistics.GroupCounts(i) / Me._statistics.TotalCount * 100, Me._percentageFormat) & StringTable.GetString(920129)
@@ -167,7 +167,7 @@ Partial Friend NotInheritable Class ReportBuilder26
                 xlsInputs(j, 1) = Me._statistics.TestStatistic
 
                 j = j + 1
-                For i = 1 To Me._statistics.GroupCount
+                For i = 1 To Me._statistics.CategoryCount
                     xlsTitles(j) = StringTable.GetString(1286314) & Me._statistics.GroupLabels(i) & StringTable.GetString(927441)
                     xlsInputs(j, 1) = StringTable.GetString(198178) & Me._statistics.GroupStatistics(i)
                     j = j + 1
