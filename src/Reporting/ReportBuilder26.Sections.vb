@@ -35,7 +35,8 @@ Partial Friend NotInheritable Class ReportBuilder26
         _statistics.Count = _statistics.TotalCount
         ReDim Preserve _statistics.Signs(_statistics.TotalCount)
         _statistics.CategoryCount = names.Count
-        _statistics.GroupNames = ("|" & String.Join("|", names)).Split("|"c)
+        names.Insert(0, "")
+        _statistics.GroupNames = names.ToArray()
         _statistics.DirectionCount = 0
         If _statistics.TotalCount = 0 Then
             _errorMessage = StringTable.GetString(1283862) + ValueFormatter.FormatLabel(ReportSettings.Columns(varIndex), False) + StringTable.GetString(1283901)
