@@ -625,17 +625,6 @@ Partial Module CategoryModels
     End Structure
 
     <Serializable()> Structure ReportOptions
-        Dim a1_1s As Integer
-        Dim a1_1t As Integer
-        Dim a1_2s As Integer
-        Dim a1_2t As Integer
-        Dim a1_cs As Integer
-        Dim a1_rs As Integer
-        Dim a1_rt As Integer
-        Dim a2_1s As Integer
-        Dim a2_1t As Integer
-        Dim a2_2s As Integer
-        Dim a2_2t As Integer
         Dim AccrossClrs As Double
         Dim Adj As Double
         Dim aij As Double
@@ -645,22 +634,6 @@ Partial Module CategoryModels
         Dim AlphaText As String
         Dim AlphaWarning As Integer
         Dim AvsBGraphClrs As Double
-        Dim BaseValue1 As Integer
-        Dim BaseValue10 As Integer
-        Dim BaseValue11 As Integer
-        Dim BaseValue12 As Integer
-        Dim BaseValue13 As Integer
-        Dim BaseValue14 As Integer
-        Dim BaseValue15 As Integer
-        Dim BaseValue16 As Integer
-        Dim BaseValue2 As Integer
-        Dim BaseValue3 As Integer
-        Dim BaseValue4 As Integer
-        Dim BaseValue5 As Integer
-        Dim BaseValue6 As Integer
-        Dim BaseValue7 As Integer
-        Dim BaseValue8 As Integer
-        Dim BaseValue9 As Integer
         Dim bij As Double
         Dim bndns As Double
         Dim BoxGraphClrs As Double
@@ -1104,33 +1077,6 @@ Partial Module CategoryModels
         Dim MedDiff As ConfidenceLimits.ConLimType
         Dim MedSRankedDiff As ConfidenceLimits.ConLimType
         Dim mi As Double
-        Dim Mode0Setting167 As Integer
-        Dim Mode0Setting168 As Integer
-        Dim Mode0Setting169 As Integer
-        Dim Mode0Setting170 As Integer
-        Dim Mode0Setting171 As Integer
-        Dim Mode0Setting172 As Integer
-        Dim Mode0Setting174 As Integer
-        Dim Mode0Setting175 As Integer
-        Dim Mode0Setting176 As Integer
-        Dim Mode0Setting177 As Integer
-        Dim Mode0Setting178 As Integer
-        Dim Mode1Setting167 As Integer
-        Dim Mode1Setting168 As Integer
-        Dim Mode1Setting171 As Integer
-        Dim Mode1Setting174 As Integer
-        Dim Mode1Setting178 As Integer
-        Dim Mode1Setting184 As Integer
-        Dim Mode2Setting167 As Integer
-        Dim Mode2Setting168 As Integer
-        Dim Mode2Setting171 As Integer
-        Dim Mode2Setting174 As Integer
-        Dim Mode2Setting178 As Integer
-        Dim Mode2Setting184 As Integer
-        Dim n1_1s As Integer
-        Dim n1_1t As Integer
-        Dim n1_2s As Integer
-        Dim n1_2t As Integer
         Dim njub As Double
         Dim njubtext As String
         Dim njump As Integer
@@ -1173,43 +1119,11 @@ Partial Module CategoryModels
         Dim PopulationVarName As String
         Dim PowerLabel As String
         Dim PrimaryEnabled As Integer
-        Dim PrimaryFirstAlternate1 As Integer
-        Dim PrimaryFirstAlternate2 As Integer
-        Dim PrimaryFirstAlternate3 As Integer
-        Dim PrimaryFirstAlternate4 As Integer
-        Dim PrimaryFirstAlternate5 As Integer
-        Dim PrimaryFirstAlternate6 As Integer
-        Dim PrimaryFirstDefault1 As Integer
-        Dim PrimaryFirstDefault2 As Integer
-        Dim PrimaryFirstDefault3 As Integer
-        Dim PrimaryFirstDefault4 As Integer
-        Dim PrimaryFirstDefault5 As Integer
-        Dim PrimaryFirstDefault6 As Integer
         Dim PrimaryOption1 As Integer
         Dim PrimaryOption2 As Integer
         Dim PrimaryOption3 As Integer
         Dim PrimaryOption4 As Integer
-        Dim PrimarySecondAlternate1 As Integer
-        Dim PrimarySecondAlternate2 As Integer
-        Dim PrimarySecondAlternate3 As Integer
-        Dim PrimarySecondAlternate4 As Integer
-        Dim PrimarySecondAlternate5 As Integer
-        Dim PrimarySecondAlternate6 As Integer
-        Dim PrimarySecondDefault1 As Integer
-        Dim PrimarySecondDefault2 As Integer
-        Dim PrimarySecondDefault3 As Integer
-        Dim PrimarySecondDefault4 As Integer
-        Dim PrimarySecondDefault5 As Integer
-        Dim PrimarySecondDefault6 As Integer
         Dim PrimaryStage As SectionVariable.P2ScoreType
-        Dim PrimaryThirdAlternate1 As Integer
-        Dim PrimaryThirdAlternate2 As Integer
-        Dim PrimaryThirdAlternate3 As Integer
-        Dim PrimaryThirdAlternate4 As Integer
-        Dim PrimaryThirdDefault1 As Integer
-        Dim PrimaryThirdDefault2 As Integer
-        Dim PrimaryThirdDefault3 As Integer
-        Dim PrimaryThirdDefault4 As Integer
         Dim ProbFormat As String
         Dim Prop2CriticalValue As Double
         Dim PropCriticalValue As Double
@@ -1240,7 +1154,6 @@ Partial Module CategoryModels
         Dim RatioTest2 As Double
         Dim RatioTest3 As Double
         Dim RatioUpperBound As Double
-        Dim reperr As Integer
         Dim Report1 As Integer
         Dim Report10 As Integer
         Dim Report100 As Integer
@@ -1452,53 +1365,15 @@ Partial Module CategoryModels
         Dim sampleSx1 As Double
         Dim sampleSx2 As Double
         Dim ScaleDiffCI As Double
-        Dim SecondaryFirstAlternate1 As Integer
-        Dim SecondaryFirstAlternate2 As Integer
-        Dim SecondaryFirstAlternate3 As Integer
-        Dim SecondaryFirstAlternate4 As Integer
-        Dim SecondaryFirstAlternate5 As Integer
-        Dim SecondaryFirstAlternate6 As Integer
-        Dim SecondaryFirstDefault1 As Integer
-        Dim SecondaryFirstDefault2 As Integer
-        Dim SecondaryFirstDefault3 As Integer
-        Dim SecondaryFirstDefault4 As Integer
-        Dim SecondaryFirstDefault5 As Integer
-        Dim SecondaryFirstDefault6 As Integer
         Dim SecondaryOption1 As Integer
         Dim SecondaryOption2 As Integer
         Dim SecondaryOption3 As Integer
         Dim SecondaryOption4 As Integer
-        Dim SecondarySecondAlternate1 As Integer
-        Dim SecondarySecondAlternate2 As Integer
-        Dim SecondarySecondAlternate3 As Integer
-        Dim SecondarySecondAlternate4 As Integer
-        Dim SecondarySecondAlternate5 As Integer
-        Dim SecondarySecondAlternate6 As Integer
-        Dim SecondarySecondDefault1 As Integer
-        Dim SecondarySecondDefault2 As Integer
-        Dim SecondarySecondDefault3 As Integer
-        Dim SecondarySecondDefault4 As Integer
-        Dim SecondarySecondDefault5 As Integer
-        Dim SecondarySecondDefault6 As Integer
         Dim SecondaryStage As SectionVariable.P2ScoreType
-        Dim SecondaryThirdAlternate1 As Integer
-        Dim SecondaryThirdAlternate2 As Integer
-        Dim SecondaryThirdAlternate3 As Integer
-        Dim SecondaryThirdAlternate4 As Integer
-        Dim SecondaryThirdDefault1 As Integer
-        Dim SecondaryThirdDefault2 As Integer
-        Dim SecondaryThirdDefault3 As Integer
-        Dim SecondaryThirdDefault4 As Integer
         Dim SecondaryTotal As Integer
         Dim SecondHeaderPrinted As Integer
         Dim SecondHigh As String
         Dim SecondLow As String
-        Dim SecondMode0Setting256 As Integer
-        Dim SecondMode0Setting257 As Integer
-        Dim SecondMode1Setting256 As Integer
-        Dim SecondMode1Setting257 As Integer
-        Dim SecondMode2Setting256 As Integer
-        Dim SecondMode2Setting257 As Integer
         Dim SecondStat As Double
         Dim Section1 As Integer
         Dim Section10 As Integer
@@ -1570,35 +1445,6 @@ Partial Module CategoryModels
         Dim Section93 As Integer
         Dim Section94 As Integer
         Dim SectionFlag As Integer
-        Dim Setting153 As Integer
-        Dim Setting154 As Integer
-        Dim Setting155 As Integer
-        Dim Setting156 As Integer
-        Dim Setting157 As Integer
-        Dim Setting158 As Integer
-        Dim Setting159 As Integer
-        Dim Setting160 As Integer
-        Dim Setting21 As Integer
-        Dim Setting22 As Integer
-        Dim Setting230 As Integer
-        Dim Setting231 As Integer
-        Dim Setting232 As Integer
-        Dim Setting233 As Integer
-        Dim Setting234 As Integer
-        Dim Setting235 As Integer
-        Dim Setting236 As Integer
-        Dim Setting237 As Integer
-        Dim Setting238 As Integer
-        Dim Setting243 As Integer
-        Dim Setting244 As Integer
-        Dim Setting245 As Integer
-        Dim Setting246 As Integer
-        Dim Setting247 As Integer
-        Dim Setting248 As Integer
-        Dim Setting249 As Integer
-        Dim Setting250 As Integer
-        Dim Setting251 As Integer
-        Dim Setting420 As Integer
         Dim Settings As ConfidenceSettingsType
         Dim ShowAdjusted As Integer
         Dim ShowApproxTests As Double
@@ -1733,15 +1579,6 @@ Partial Module CategoryModels
         Dim TestResults() As Double
         Dim Tests() As TestStatisticType
         Dim ThirdHeaderPrinted As Integer
-        Dim ThirdMode0Setting261 As Integer
-        Dim ThirdMode0Setting262 As Integer
-        Dim ThirdMode0Setting263 As Integer
-        Dim ThirdMode1Setting261 As Integer
-        Dim ThirdMode1Setting262 As Integer
-        Dim ThirdMode1Setting263 As Integer
-        Dim ThirdMode2Setting261 As Integer
-        Dim ThirdMode2Setting262 As Integer
-        Dim ThirdMode2Setting263 As Integer
         Dim Title As String
         Dim Title1 As Integer
         Dim Title2 As Integer
