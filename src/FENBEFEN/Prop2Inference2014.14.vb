@@ -26,43 +26,43 @@ Partial Public NotInheritable Class Prop2Inference2014
         ' When the record is zero, all primary options are forced to zero, whatever their own
         ' records hold.
         If Records(422).ParagraphValues(0) = 0 Then
-            Profile.PrimaryEnabled = 0
-            Profile.PrimaryOption1 = 0
-            Profile.PrimaryOption2 = 0
-            Profile.PrimaryOption3 = 0
-            Profile.PrimaryOption4 = 0
+            Profile.ShowVariants = 0
+            Profile.ShowVariant0 = 0
+            Profile.ShowVariant1 = 0
+            Profile.ShowVariant2 = 0
+            Profile.ShowVariant3 = 0
         Else
-            Profile.PrimaryOption1 = CInt(Records(425).ParagraphValues(0))
-            Profile.PrimaryOption2 = CInt(Records(427).ParagraphValues(0))
-            Profile.PrimaryOption3 = CInt(Records(428).ParagraphValues(0))
-            Profile.PrimaryOption4 = CInt(Records(429).ParagraphValues(0))
-            ' The four option values are summed and then clamped to 1 below, so PrimaryEnabled is
+            Profile.ShowVariant0 = CInt(Records(425).ParagraphValues(0))
+            Profile.ShowVariant1 = CInt(Records(427).ParagraphValues(0))
+            Profile.ShowVariant2 = CInt(Records(428).ParagraphValues(0))
+            Profile.ShowVariant3 = CInt(Records(429).ParagraphValues(0))
+            ' The four option values are summed and then clamped to 1 below, so ShowVariants is
             ' 1 if any option is nonzero. For example, options 1, 0, 1, 0 give a sum of 2 and a
             ' flag of 1.
-            Profile.PrimaryEnabled = Profile.PrimaryOption1 + Profile.PrimaryOption2 + Profile.PrimaryOption3 + Profile.PrimaryOption4
-            If Profile.PrimaryEnabled <> 0 Then
-                Profile.PrimaryEnabled = 1
+            Profile.ShowVariants = Profile.ShowVariant0 + Profile.ShowVariant1 + Profile.ShowVariant2 + Profile.ShowVariant3
+            If Profile.ShowVariants <> 0 Then
+                Profile.ShowVariants = 1
             End If
         End If
 
         If Records(430).ParagraphValues(0) = 0 Then
-            Profile.SecondaryTotal = 0
-            Profile.SecondaryOption1 = 0
-            Profile.SecondaryOption2 = 0
-            Profile.SecondaryOption3 = 0
-            Profile.SecondaryOption4 = 0
+            Profile.ShowCrossTab = 0
+            Profile.ShowCounts = 0
+            Profile.ShowRowPercents = 0
+            Profile.ShowProportions = 0
+            Profile.ShowTotalPercents = 0
         Else
-            Profile.SecondaryOption1 = CInt(Records(433).ParagraphValues(0))
-            Profile.SecondaryOption2 = CInt(Records(439).ParagraphValues(0))
-            Profile.SecondaryOption3 = CInt(Records(440).ParagraphValues(0))
-            Profile.SecondaryOption4 = CInt(Records(441).ParagraphValues(0))
-            ' Unlike PrimaryEnabled, this keeps the raw sum and is not clamped to 1.
-            Profile.SecondaryTotal = Profile.SecondaryOption1 + Profile.SecondaryOption2 + Profile.SecondaryOption3 + Profile.SecondaryOption4
+            Profile.ShowCounts = CInt(Records(433).ParagraphValues(0))
+            Profile.ShowRowPercents = CInt(Records(439).ParagraphValues(0))
+            Profile.ShowProportions = CInt(Records(440).ParagraphValues(0))
+            Profile.ShowTotalPercents = CInt(Records(441).ParagraphValues(0))
+            ' Unlike ShowVariants, this keeps the raw sum and is not clamped to 1.
+            Profile.ShowCrossTab = Profile.ShowCounts + Profile.ShowRowPercents + Profile.ShowProportions + Profile.ShowTotalPercents
         End If
 
         Profile.Counter1 = 0
         Profile.Counter2 = 0
-        Profile.InputDelta = CInt(Records(220).ParagraphValues(0))
+        Profile.ShowSummary = CInt(Records(220).ParagraphValues(0))
         Call ApplyCoreSettings()
         Call ApplyModeSettings()
         Call ReadPrimaryValues()
@@ -71,6 +71,7 @@ Partial Public NotInheritable Class Prop2Inference2014
         Call LoadInputs()
         Call ComputeInferredFlags()
         Call LoadSettings()
+        Call LoadTableOptions()
         ' The flag is reset before ComputeEstimates so that only an error from this run can stop
         ' the report.
         _crossTab.ErrorFlag = 0

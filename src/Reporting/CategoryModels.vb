@@ -1041,7 +1041,6 @@ Partial Module CategoryModels
         Dim Hypotheses() As Double
         Dim HypothesisLabel As String
         Dim IAdj As Integer
-        Dim InputDelta As Integer
         Dim InputRecord As SectionVariable.P2TableType
         Dim IntRateDiff As IntervalOptionType
         Dim Iterations As Integer
@@ -1118,11 +1117,6 @@ Partial Module CategoryModels
         Dim PooledProportion As Double
         Dim PopulationVarName As String
         Dim PowerLabel As String
-        Dim PrimaryEnabled As Integer
-        Dim PrimaryOption1 As Integer
-        Dim PrimaryOption2 As Integer
-        Dim PrimaryOption3 As Integer
-        Dim PrimaryOption4 As Integer
         Dim PrimaryStage As SectionVariable.P2ScoreType
         Dim ProbFormat As String
         Dim Prop2CriticalValue As Double
@@ -1365,12 +1359,7 @@ Partial Module CategoryModels
         Dim sampleSx1 As Double
         Dim sampleSx2 As Double
         Dim ScaleDiffCI As Double
-        Dim SecondaryOption1 As Integer
-        Dim SecondaryOption2 As Integer
-        Dim SecondaryOption3 As Integer
-        Dim SecondaryOption4 As Integer
         Dim SecondaryStage As SectionVariable.P2ScoreType
-        Dim SecondaryTotal As Integer
         Dim SecondHeaderPrinted As Integer
         Dim SecondHigh As String
         Dim SecondLow As String
