@@ -119,18 +119,18 @@ Partial Public NotInheritable Class Prop2Inference2014
 
         ' The second footer is written only for warning levels 1 and 2; for any other positive
         ' level the added slot stays empty.
-        If Profile.AlphaWarning > 0 Then
+        If Profile.equalv > 0 Then
 
             c.FooterCount = c.FooterCount + 1
 
             ' Preserve keeps the footer that was already written.
             ReDim Preserve c.Footers(c.FooterCount)
 
-            Select Case Profile.AlphaWarning
+            Select Case Profile.equalv
                 Case 1
-                    c.Footers(c.FooterCount) = StringTable.GetString(1187018) & ValueFormatter.FormatPercent(CStr(Profile.Alpha), False) & StringTable.GetString(1187087)
+                    c.Footers(c.FooterCount) = StringTable.GetString(1187018) & ValueFormatter.FormatPercent(CStr(Profile.sm1), False) & StringTable.GetString(1187087)
                 Case 2
-                    c.Footers(c.FooterCount) = StringTable.GetString(1187018) & ValueFormatter.FormatPercent(CStr(Profile.Alpha), False) & StringTable.GetString(1187136)
+                    c.Footers(c.FooterCount) = StringTable.GetString(1187018) & ValueFormatter.FormatPercent(CStr(Profile.sm1), False) & StringTable.GetString(1187136)
             End Select
         End If
 
@@ -192,17 +192,17 @@ Partial Public NotInheritable Class Prop2Inference2014
         End With
 
         ' With no alpha warning, the footer count and footers are left unset.
-        If Profile.AlphaWarning > 0 Then
+        If Profile.equalv > 0 Then
 
             x.FooterCount = 1
 
             ReDim x.Footers(x.FooterCount)
 
-            Select Case Profile.AlphaWarning
+            Select Case Profile.equalv
                 Case 1
-                    x.Footers(1) = StringTable.GetString(1187018) & ValueFormatter.FormatPercent(CStr(Profile.Alpha), False) & StringTable.GetString(1187087)
+                    x.Footers(1) = StringTable.GetString(1187018) & ValueFormatter.FormatPercent(CStr(Profile.sm1), False) & StringTable.GetString(1187087)
                 Case 2
-                    x.Footers(1) = StringTable.GetString(1187018) & ValueFormatter.FormatPercent(CStr(Profile.Alpha), False) & StringTable.GetString(1187136)
+                    x.Footers(1) = StringTable.GetString(1187018) & ValueFormatter.FormatPercent(CStr(Profile.sm1), False) & StringTable.GetString(1187136)
             End Select
         End If
         MatrixPrinter.PrintMatrixData(x, _heModel)

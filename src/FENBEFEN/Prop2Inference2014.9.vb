@@ -94,15 +94,15 @@ Partial Public NotInheritable Class Prop2Inference2014
 		End If
 
 		' Footnote
-		If Profile.FooterMode > 0 Then
+		If Profile.equalv > 0 Then
 			d.FooterCount = 1
 			d.Footers = New String(d.FooterCount) {}
 			' Modes 1 and 2 differ only in the closing text after the formatted value.
-			Select Case Profile.FooterMode
+			Select Case Profile.equalv
 				Case 1
-					d.Footers(1) = StringTable.GetString(1187018) + ValueFormatter.FormatNumberText(CStr(Profile.FooterValue), False) + StringTable.GetString(1187087)
+					d.Footers(1) = StringTable.GetString(1187018) + ValueFormatter.FormatNumberText(CStr(Profile.sm1), False) + StringTable.GetString(1187087)
 				Case 2
-					d.Footers(1) = StringTable.GetString(1187018) + ValueFormatter.FormatNumberText(CStr(Profile.FooterValue), False) + StringTable.GetString(1187136)
+					d.Footers(1) = StringTable.GetString(1187018) + ValueFormatter.FormatNumberText(CStr(Profile.sm1), False) + StringTable.GetString(1187136)
 			End Select
 		End If
 

@@ -9,19 +9,19 @@ Namespace FENBEFEN
 Partial Public NotInheritable Class Props2corr2014
 
 	Private Sub FillReportFields()
-		' Psi stays zero unless row 91's value is positive; otherwise it is one more than row 43's
+		' AliasDefn stays zero unless row 91's value is positive; otherwise it is one more than row 43's
 		' value, so 4 gives 5. The state and its input record must hold the same value.
 		If _dataRows(91).ParagraphValues(0) > 0 Then
-			_calcState.Psi = _dataRows(43).ParagraphValues(0) + 1
+			_calcState.AliasDefn = _dataRows(43).ParagraphValues(0) + 1
 			_calcState.InputRecord.Psi = _dataRows(43).ParagraphValues(0) + 1
 		Else
-			_calcState.Psi = 0
+			_calcState.AliasDefn = 0
 			_calcState.InputRecord.Psi = 0
 		End If
 
-		' Abs keeps Kappa non-negative whatever sign the cumulative probability returns. Both
+		' Abs keeps vSamplesize non-negative whatever sign the cumulative probability returns. Both
 		' copies are computed from the same input.
-		_calcState.Kappa = Abs(Reporting.MathHelper.CumulativeProbability(_dataRows(44).ParagraphValues(0)))
+		_calcState.vSamplesize = Abs(Reporting.MathHelper.CumulativeProbability(_dataRows(44).ParagraphValues(0)))
 		_calcState.InputRecord.Kappa = Abs(Reporting.MathHelper.CumulativeProbability(_dataRows(44).ParagraphValues(0)))
 
 		' Every text uses the same _lookupOffset, so changing it shifts all labels together.

@@ -104,16 +104,16 @@ Partial Public NotInheritable Class Props2corr2014
         End If
 
 
-        ' A FooterMode of zero or less adds no footer. Modes 1 and 2 differ only in the closing
-        ' text after the formatted FooterValue.
-        If _calcState.FooterMode > 0 Then
+        ' An AliasDefn of zero or less adds no footer. Modes 1 and 2 differ only in the closing
+        ' text after the formatted vSamplesize.
+        If _calcState.AliasDefn > 0 Then
             rRep.FooterCount = 1
             ReDim rRep.Footers(rRep.FooterCount)
-            Select Case _calcState.FooterMode
+            Select Case _calcState.AliasDefn
                 Case 1
-                    rRep.Footers(1) = Reporting.StringTable.GetString(1187018) + Reporting.ValueFormatter.FormatValue(CStr(_calcState.FooterValue), False) + Reporting.StringTable.GetString(1187087)
+                    rRep.Footers(1) = Reporting.StringTable.GetString(1187018) + Reporting.ValueFormatter.FormatValue(CStr(_calcState.vSamplesize), False) + Reporting.StringTable.GetString(1187087)
                 Case 2
-                    rRep.Footers(1) = Reporting.StringTable.GetString(1187018) + Reporting.ValueFormatter.FormatValue(CStr(_calcState.FooterValue), False) + Reporting.StringTable.GetString(1187136)
+                    rRep.Footers(1) = Reporting.StringTable.GetString(1187018) + Reporting.ValueFormatter.FormatValue(CStr(_calcState.vSamplesize), False) + Reporting.StringTable.GetString(1187136)
             End Select
         End If
 

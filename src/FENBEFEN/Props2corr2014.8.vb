@@ -18,40 +18,40 @@ Partial Public NotInheritable Class Props2corr2014
         ' cleared.
         If _dataRows(422).ParagraphValues(0) = 0 Then
             'No titles
-            _calcState.HasTitles = 0
-            _calcState.Title1 = 0
-            _calcState.Title2 = 0
-            _calcState.Title3 = 0
-            _calcState.Title4 = 0
+            _calcState.Graph = 0
+            _calcState.GraphBox = 0
+            _calcState.GraphMeans = 0
+            _calcState.GraphIMR = 0
+            _calcState.GraphNP = 0
         Else
-            _calcState.Title1 = CType(_dataRows(425).ParagraphValues(0), Integer)
-            _calcState.Title2 = CType(_dataRows(427).ParagraphValues(0), Integer)
-            _calcState.Title3 = CType(_dataRows(428).ParagraphValues(0), Integer)
-            _calcState.Title4 = CType(_dataRows(429).ParagraphValues(0), Integer)
+            _calcState.GraphBox = CType(_dataRows(425).ParagraphValues(0), Integer)
+            _calcState.GraphMeans = CType(_dataRows(427).ParagraphValues(0), Integer)
+            _calcState.GraphIMR = CType(_dataRows(428).ParagraphValues(0), Integer)
+            _calcState.GraphNP = CType(_dataRows(429).ParagraphValues(0), Integer)
 
             ' Any nonzero sum counts as having titles and is stored as 1. For example, flags 1, 0,
             ' 1, 0 sum to 2 and become 1.
-            _calcState.HasTitles = _calcState.Title1 + _calcState.Title2 + _calcState.Title3 + _calcState.Title4
+            _calcState.Graph = _calcState.GraphBox + _calcState.GraphMeans + _calcState.GraphIMR + _calcState.GraphNP
 
             'If any titles (whether blank or not) then this = 1.
-            If _calcState.HasTitles <> 0 Then _calcState.HasTitles = 1
+            If _calcState.Graph <> 0 Then _calcState.Graph = 1
         End If
 
         If _dataRows(430).ParagraphValues(0) = 0 Then
             'No summary
-            _calcState.SummaryTotal = 0
-            _calcState.Summary1 = 0
-            _calcState.Summary2 = 0
-            _calcState.Summary3 = 0
-            _calcState.Summary4 = 0
+            _calcState.Iterations = 0
+            _calcState.ShowPearson = 0
+            _calcState.ShowAdjusted = 0
+            _calcState.ShowMarginal = 0
+            _calcState.ShowPercent = 0
         Else
-            _calcState.Summary1 = CType(_dataRows(433).ParagraphValues(0), Integer)
-            _calcState.Summary2 = CType(_dataRows(439).ParagraphValues(0), Integer)
-            _calcState.Summary3 = CType(_dataRows(440).ParagraphValues(0), Integer)
-            _calcState.Summary4 = CType(_dataRows(441).ParagraphValues(0), Integer)
+            _calcState.ShowPearson = CType(_dataRows(433).ParagraphValues(0), Integer)
+            _calcState.ShowAdjusted = CType(_dataRows(439).ParagraphValues(0), Integer)
+            _calcState.ShowMarginal = CType(_dataRows(440).ParagraphValues(0), Integer)
+            _calcState.ShowPercent = CType(_dataRows(441).ParagraphValues(0), Integer)
 
-            ' Unlike HasTitles, this keeps the raw sum. For example, 1, 0, 1, 1 gives 3.
-            _calcState.SummaryTotal = _calcState.Summary1 + _calcState.Summary2 + _calcState.Summary3 + _calcState.Summary4
+            ' Unlike Graph, this keeps the raw sum. For example, 1, 0, 1, 1 gives 3.
+            _calcState.Iterations = _calcState.ShowPearson + _calcState.ShowAdjusted + _calcState.ShowMarginal + _calcState.ShowPercent
         End If
 
         'Place titles
@@ -59,7 +59,7 @@ Partial Public NotInheritable Class Props2corr2014
 
         _calcState.LineCount = 0
         _calcState.SectionFlag = 0
-        _calcState.CumulativeLines = CType(_dataRows(220).ParagraphValues(0), Integer) 'Cumulative
+        _calcState.ReportEnabled = CType(_dataRows(220).ParagraphValues(0), Integer) 'Cumulative
 
         'Start writing results
         _crossTab.ErrorFlag = 0

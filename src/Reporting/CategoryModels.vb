@@ -632,7 +632,6 @@ Partial Module CategoryModels
         Dim Alpha As Double
         Dim AlphaLabel As String
         Dim AlphaText As String
-        Dim AlphaWarning As Integer
         Dim AvsBGraphClrs As Double
         Dim bij As Double
         Dim bndns As Double
@@ -914,7 +913,6 @@ Partial Module CategoryModels
         Dim Counts As CountPairType
         Dim CovariatesName As String
         Dim CriticalValue As Double
-        Dim CumulativeLines As Integer
         Dim Denominator1 As Integer
         Dim Denominator2 As Integer
         Dim Design As DesignInputType
@@ -995,8 +993,6 @@ Partial Module CategoryModels
         Dim fltNotInProfStudy1 As Integer
         Dim fltNotInProfStudy2 As Integer
         Dim fltTotalCases As Integer
-        Dim FooterMode As Integer
-        Dim FooterValue As String
         Dim FreqVarLabel As String
         Dim FromtoClrs As Double
         Dim GrandTotal As Integer
@@ -1036,7 +1032,6 @@ Partial Module CategoryModels
         Dim H22NN11 As TailProbabilityType
         Dim H2NN11 As TailProbabilityType
         Dim HasFreqVar As Integer
-        Dim HasTitles As Integer
         Dim HighDiffCIClrs As Double
         Dim Hypotheses() As Double
         Dim HypothesisLabel As String
@@ -1044,7 +1039,6 @@ Partial Module CategoryModels
         Dim InputRecord As SectionVariable.P2TableType
         Dim IntRateDiff As IntervalOptionType
         Dim Iterations As Integer
-        Dim Kappa As Double
         Dim Label1 As String
         Dim Label2 As String
         Dim Label3 As String
@@ -1127,7 +1121,6 @@ Partial Module CategoryModels
         Dim ProportionCount1 As Double
         Dim ProportionCount2 As Double
         Dim ProportionFormat As String
-        Dim Psi As Integer
         Dim Q As Double
         Dim QuaternaryStage As SectionVariable.P2ScoreType
         Dim RankDiff As IntervalOptionType
@@ -1548,11 +1541,6 @@ Partial Module CategoryModels
         Dim sumadded As Integer
         Dim SumFlag As Integer
         Dim Summary As SampleSummaryType
-        Dim Summary1 As Integer
-        Dim Summary2 As Integer
-        Dim Summary3 As Integer
-        Dim Summary4 As Integer
-        Dim SummaryTotal As Integer
         Dim sw_tab As Integer
         Dim T1 As Double
         Dim T2 As Double
@@ -1569,10 +1557,6 @@ Partial Module CategoryModels
         Dim Tests() As TestStatisticType
         Dim ThirdHeaderPrinted As Integer
         Dim Title As String
-        Dim Title1 As Integer
-        Dim Title2 As Integer
-        Dim Title3 As Integer
-        Dim Title4 As Integer
         Dim TitleText As String
         Dim Total As Double
         Dim txtMVar As String
@@ -1611,7 +1595,7 @@ Partial Module CategoryModels
         Dim vSampleMean2 As Integer
         Dim vSampleProp1 As Double
         Dim vSampleProp2 As Double
-        Dim vSamplesize As String
+        Dim vSamplesize As Double
         Dim XValStr As String
         Dim XValue As Integer
         Dim YValBStr As String
