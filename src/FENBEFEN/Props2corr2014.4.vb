@@ -31,14 +31,14 @@ Partial Public NotInheritable Class Props2corr2014
         End If
 
         'Collect input options
-        _cellRow.OptionOne = CInt(_dataRows(461).ParagraphValues(0))
-        _cellRow.OptionTwo = CInt(_dataRows(462).ParagraphValues(0))
-        _cellRow.OptionThree = CInt(_dataRows(463).ParagraphValues(0))
-        _cellRow.OptionFour = CInt(_dataRows(464).ParagraphValues(0))
+        _cellRow.optbox = CInt(_dataRows(461).ParagraphValues(0))
+        _cellRow.optbox2 = CInt(_dataRows(462).ParagraphValues(0))
+        _cellRow.optbox3 = CInt(_dataRows(463).ParagraphValues(0))
+        _cellRow.optbox4 = CInt(_dataRows(464).ParagraphValues(0))
         _cellRow.OptionFive = CInt(_dataRows(465).ParagraphValues(0))
         _cellRow.OptionSix = CInt(_dataRows(466).ParagraphValues(0))
-        _cellRow.OptionSeven = CInt(_dataRows(467).ParagraphValues(0))
-        _cellRow.OptionEight = CInt(_dataRows(468).ParagraphValues(0))
+        _cellRow.CorrReportType = CInt(_dataRows(467).ParagraphValues(0))
+        _cellRow.CorrTestOfSignificance = CInt(_dataRows(468).ParagraphValues(0))
 
         ' The two-sided test takes Mode straight from the entry (0, 1 or 2). The one-sided tests
         ' map entry 0 to Mode 1 and entry 1 to Mode 2, so Mode 0 only arises from the two-sided
@@ -82,7 +82,7 @@ Partial Public NotInheritable Class Props2corr2014
                 _cellRow.HasPairSix = 0
                 _cellRow.HasPairSeven = 0
                 _cellRow.HasPairEight = 0
-                _cellRow.HasPairNine = 0
+                _cellRow.PairCount = 0
                 'Correlation must lie between -1 and 1
                 If (_cellRow.FirstStat.Rho >= 1) Or (_cellRow.FirstStat.Rho <= -1) Then
                     _crossTab.FormError = StringTable.GetString(1193010)
@@ -95,7 +95,7 @@ Partial Public NotInheritable Class Props2corr2014
                 _cellRow.HasPairThree = 0
                 _cellRow.HasPairSeven = 0
                 _cellRow.HasPairEight = 0
-                _cellRow.HasPairNine = 0
+                _cellRow.PairCount = 0
                 'Correlation must lie between -1 and 1
                 If (_cellRow.FirstStat.Rho >= 1) Or (_cellRow.FirstStat.Rho <= -1) Then
                     _crossTab.FormError = StringTable.GetString(1193010)
@@ -108,7 +108,7 @@ Partial Public NotInheritable Class Props2corr2014
                 _cellRow.HasPairThree = 0
                 _cellRow.HasPairFive = 0
                 _cellRow.HasPairSix = 0
-                _cellRow.HasPairNine = 0
+                _cellRow.PairCount = 0
                 'Correlation must lie between -1 and 1
                 If (_cellRow.FirstStat.Rho >= 1) Or (_cellRow.FirstStat.Rho <= -1) Then
                     _crossTab.FormError = StringTable.GetString(1193010)
@@ -121,7 +121,7 @@ Partial Public NotInheritable Class Props2corr2014
                 _cellRow.HasPairThree = 0
                 _cellRow.HasPairFive = 0
                 _cellRow.HasPairSix = 0
-                _cellRow.HasPairNine = CInt(_dataRows(489).ParagraphValues(0))
+                _cellRow.PairCount = CInt(_dataRows(489).ParagraphValues(0))
                 ' The upper bound is made positive and must lie strictly inside (0, 1), for
                 ' example 0.3.
                 _cellRow.ConfidenceData.UpBound = Math.Abs(MathHelper.ToNumber(_dataRows(487).ParagraphValues(0)))
@@ -141,7 +141,7 @@ Partial Public NotInheritable Class Props2corr2014
         'Determine the second correlation option
         Select Case _titleCode
             Case 339  ''Two-Sided Test
-                _cellRow.SecondMode = CInt(_dataRows(511).ParagraphValues(0))
+                _cellRow.AlternativeType = CInt(_dataRows(511).ParagraphValues(0))
                 _cellRow.SecondStat.Rho = MathHelper.ToNumber(_dataRows(473).ParagraphValues(0))
                 ' The second correlation must be strictly positive. Equivalence skips this check
                 ' and reads bounds instead.
@@ -152,10 +152,10 @@ Partial Public NotInheritable Class Props2corr2014
             Case 351  ''Upper One-Sided Test
                 Select Case _dataRows(511).ParagraphValues(0)
                     Case 0
-                        _cellRow.SecondMode = 1
+                        _cellRow.AlternativeType = 1
                         _cellRow.SecondStat.Rho = MathHelper.ToNumber(_dataRows(473).ParagraphValues(0))
                     Case 1
-                        _cellRow.SecondMode = 2
+                        _cellRow.AlternativeType = 2
                         _cellRow.SecondStat.Rho = MathHelper.ToNumber(_dataRows(474).ParagraphValues(0))
                 End Select
                 If _cellRow.SecondStat.Rho <= 0 Then
@@ -165,10 +165,10 @@ Partial Public NotInheritable Class Props2corr2014
             Case 349  ''Lower One-Sided Test
                 Select Case _dataRows(511).ParagraphValues(0)
                     Case 0
-                        _cellRow.SecondMode = 1
+                        _cellRow.AlternativeType = 1
                         _cellRow.SecondStat.Rho = MathHelper.ToNumber(_dataRows(473).ParagraphValues(0))
                     Case 1
-                        _cellRow.SecondMode = 2
+                        _cellRow.AlternativeType = 2
                         _cellRow.SecondStat.Rho = MathHelper.ToNumber(_dataRows(474).ParagraphValues(0))
                 End Select
                 If _cellRow.SecondStat.Rho <= 0 Then
@@ -176,42 +176,42 @@ Partial Public NotInheritable Class Props2corr2014
                     _crossTab.ErrorFlag = 1 : Exit Sub
                 End If
             Case 350  ''Equivalence
-                _cellRow.SecondMode = 99
+                _cellRow.AlternativeType = 99
         End Select
 
         'Determine the specified second entry
-        Select Case _cellRow.SecondMode
-            ' Row 484 goes to exactly one flag chosen by SecondMode, and Equivalence reads row 492
+        Select Case _cellRow.AlternativeType
+            ' Row 484 goes to exactly one flag chosen by AlternativeType, and Equivalence reads row 492
             ' instead.
             Case 0
-                _cellRow.HasDiffOne = CInt(_dataRows(484).ParagraphValues(0))
-                _cellRow.HasDiffTwo = 0
-                _cellRow.HasDiffThree = 0
-                _cellRow.HasDiffFour = 0
+                _cellRow.ShowTwoSidedReport = CInt(_dataRows(484).ParagraphValues(0))
+                _cellRow.ShowLowerTailReport = 0
+                _cellRow.ShowUpperTailReport = 0
+                _cellRow.HPosit = 0
             Case 1
-                _cellRow.HasDiffOne = 0
-                _cellRow.HasDiffTwo = CInt(_dataRows(484).ParagraphValues(0))
-                _cellRow.HasDiffThree = 0
-                _cellRow.HasDiffFour = 0
+                _cellRow.ShowTwoSidedReport = 0
+                _cellRow.ShowLowerTailReport = CInt(_dataRows(484).ParagraphValues(0))
+                _cellRow.ShowUpperTailReport = 0
+                _cellRow.HPosit = 0
             Case 2
-                _cellRow.HasDiffOne = 0
-                _cellRow.HasDiffTwo = 0
-                _cellRow.HasDiffThree = CInt(_dataRows(484).ParagraphValues(0))
-                _cellRow.HasDiffFour = 0
+                _cellRow.ShowTwoSidedReport = 0
+                _cellRow.ShowLowerTailReport = 0
+                _cellRow.ShowUpperTailReport = CInt(_dataRows(484).ParagraphValues(0))
+                _cellRow.HPosit = 0
             Case 99  ''Equivalence
-                _cellRow.HasDiffOne = 0
-                _cellRow.HasDiffTwo = 0
-                _cellRow.HasDiffThree = 0
-                _cellRow.HasDiffFour = CInt(_dataRows(492).ParagraphValues(0))
+                _cellRow.ShowTwoSidedReport = 0
+                _cellRow.ShowLowerTailReport = 0
+                _cellRow.ShowUpperTailReport = 0
+                _cellRow.HPosit = CInt(_dataRows(492).ParagraphValues(0))
                 ' Both values are made positive. The upper bound must exceed 1 and the lower bound
                 ' must stay below 1, so 1.25 and 0.8 pass while 1.0 fails the upper check.
-                _cellRow.BoundData.UpBound = Math.Abs(MathHelper.ToNumber(_dataRows(490).ParagraphValues(0)))
-                If _cellRow.BoundData.UpBound <= 1 Then
+                _cellRow.rCorrel.UpBound = Math.Abs(MathHelper.ToNumber(_dataRows(490).ParagraphValues(0)))
+                If _cellRow.rCorrel.UpBound <= 1 Then
                     _crossTab.FormError = StringTable.GetString(1193450)
                     _crossTab.ErrorFlag = 1 : Exit Sub
                 End If
-                _cellRow.BoundData.LowBound = Math.Abs(MathHelper.ToNumber(_dataRows(491).ParagraphValues(0)))
-                If _cellRow.BoundData.LowBound >= 1 Then
+                _cellRow.rCorrel.LowBound = Math.Abs(MathHelper.ToNumber(_dataRows(491).ParagraphValues(0)))
+                If _cellRow.rCorrel.LowBound >= 1 Then
                     _crossTab.FormError = StringTable.GetString(1193537)
                     _crossTab.ErrorFlag = 1 : Exit Sub
                 End If
@@ -273,7 +273,7 @@ Partial Public NotInheritable Class Props2corr2014
         ' the halved split used for ZValue.
         _cellRow.CriticalValue = Math.Abs(NormalDistribution.ComputeNormalQuantile(_cellRow.ProbThreshold))
         _cellRow.ConfidenceData.Alpha = _cellRow.ProbThreshold
-        _cellRow.BoundData.Alpha = _cellRow.ProbThreshold
+        _cellRow.rCorrel.Alpha = _cellRow.ProbThreshold
 
     End Sub
 

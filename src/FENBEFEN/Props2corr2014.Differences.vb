@@ -4,12 +4,13 @@ Namespace FENBEFEN
 Partial Public NotInheritable Class Props2corr2014
 
     ''' <summary>
-    ''' The difference tests of the chosen hypothesis (HasDiffOne to HasDiffFour, one per kind):
-    ''' each of the two test results (EighthStat and NinthStat) with its estimate, confidence
-    ''' limits, probability and decision. Nothing is written when no difference test is chosen.
+    ''' The difference tests the panel's group between the first and the second hypothesis groups
+    ''' asks for (records 465 and 466, loaded as OptionFive and OptionSix), in that place of the
+    ''' report: each chosen test result (EighthStat, NinthStat) with its estimate, confidence
+    ''' limits, probability and decision. Nothing is written when neither is chosen.
     ''' </summary>
     Private Sub ApplyLayout2()
-        If (_cellRow.HasDiffOne Or _cellRow.HasDiffTwo Or _cellRow.HasDiffThree Or _cellRow.HasDiffFour) = 0 Then Exit Sub
+        If (_cellRow.OptionFive Or _cellRow.OptionSix) = 0 Then Exit Sub
         ReportSettings.PageLayout.OutputWidth = 6
         _document.TitleRuler = _rulers(2)
         ReportPrinter.WriteTitleBlock(_document)
@@ -18,7 +19,11 @@ Partial Public NotInheritable Class Props2corr2014
         _document.FirstSectionTitle = 1
         ReportPrinter.WriteTitle2(_cellRow.HeadingText, 0, _document)
         ReportPrinter.ApplyFormatting(_document, 0, 0)
-        For Each result As PrintRecords.StatResult In New PrintRecords.StatResult() {_cellRow.EighthStat, _cellRow.NinthStat}
+        Dim chosen() As Integer = {_cellRow.OptionFive, _cellRow.OptionSix}
+        Dim results() As PrintRecords.StatResult = {_cellRow.EighthStat, _cellRow.NinthStat}
+        For k As Integer = 0 To 1
+            If chosen(k) = 0 Then Continue For
+            Dim result As PrintRecords.StatResult = results(k)
             ReportPrinter.Invoke(result.Label, 0, ValueFormatter.FormatValue(result.CI.Value, _cellRow.EstimateFormat), 0, ValueFormatter.FormatValue(result.CI.Lower, _cellRow.EstimateFormat), 0, ValueFormatter.FormatValue(result.CI.Upper, _cellRow.EstimateFormat), 0, ValueFormatter.FormatValue(result.Prob, _cellRow.ProbFormat), 0, result.Decision, 0, _document)
         Next
         ReportPrinter.WriteBlankLine(_document)

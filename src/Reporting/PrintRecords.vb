@@ -33,7 +33,6 @@ Partial Friend NotInheritable Class PrintRecords
         Dim AlternativeType As Integer
         Dim BaseStat As StatResult
         Dim BetaPuiss As Double
-        Dim BoundData As StatResult
         Dim Cells As TableCounts
         Dim ComparisonEstimate As StatResult
         Dim ConfAlpha As Double
@@ -62,14 +61,9 @@ Partial Friend NotInheritable Class PrintRecords
         Dim FirstStat As StatResult
         Dim FourthMeasure As EstimateLimits
         Dim FourthStat As StatResult
-        Dim HasDiffFour As Integer
-        Dim HasDiffOne As Integer
-        Dim HasDiffThree As Integer
-        Dim HasDiffTwo As Integer
         Dim HasPairEight As Integer
         Dim HasPairFive As Integer
         Dim HasPairFour As Integer
-        Dim HasPairNine As Integer
         Dim HasPairOne As Integer
         Dim HasPairSeven As Integer
         Dim HasPairSix As Integer
@@ -99,14 +93,8 @@ Partial Friend NotInheritable Class PrintRecords
         Dim Option1Stat As EstimateLimits
         Dim Option2Stat As EstimateLimits
         Dim Option4Stat As EstimateLimits
-        Dim OptionEight As Integer
         Dim OptionFive As Integer
-        Dim OptionFour As Integer
-        Dim OptionOne As Integer
-        Dim OptionSeven As Integer
         Dim OptionSix As Integer
-        Dim OptionThree As Integer
-        Dim OptionTwo As Integer
         Dim PairCount As Integer
         Dim PercentFormat As String
         Dim PlotAlpha As Double
@@ -120,7 +108,6 @@ Partial Friend NotInheritable Class PrintRecords
         Dim ReferenceEstimate As StatResult
         Dim RowName As String
         Dim SampleLabel As String
-        Dim SecondMode As Integer
         Dim SecondRatio As EstimateLimits
         Dim SecondSeries As StatResult
         Dim SecondStat As StatResult
