@@ -1,0 +1,15 @@
+Namespace Reporting
+Partial Friend NotInheritable Class ChartBuilder2
+
+    ''' <summary>Whether the chart keeps this row by its row choices (ControlChartRules.KeepsRow).</summary>
+    Private Function IsRowValid(ByVal row As Integer) As Boolean
+        Return ControlChartRules.KeepsRow(row, ChartParams)
+    End Function
+
+    ''' <summary>The rulers the report's tables use (slots 1 to 15), set after the document is reset.</summary>
+    Private Sub WriteRunTitles()
+        ReportPrinter.SetStandardRulers(RulerItems, 15)
+    End Sub
+
+End Class
+End Namespace
