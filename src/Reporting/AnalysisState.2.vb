@@ -31,7 +31,7 @@ Partial Friend NotInheritable Class AnalysisState
         ReDim Footnotes(4)
         ' Only errors raised from here on reach L1. Failures in the setup above are not trapped.
         On Error GoTo L1
-        InitializeStrings()
+        ValueTools.InitializeStrings(iTemplateNumber, Notes)
 
         _model.ModuleNumber = CInt(HeEntries(252).ParagraphValues(0))
         _model.ModuleName = CStr(HeEntries(253).ParagraphValues(0))
