@@ -264,8 +264,8 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
         Select Case _analysis.Layout
 
             Case 1
-                ComputePairedAgreement() 'paired tests t-test, LOA
-                WriteReport() 'Bland-Altman Chart
+                Compute() 'paired tests t-test, LOA
+                FillReport() 'Bland-Altman Chart
 
             Case 2
                 Compute() 'paired tests t-test, LOA
