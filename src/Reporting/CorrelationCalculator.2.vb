@@ -64,37 +64,37 @@ Namespace Reporting
 			DefaultPointStyle.ShowSection18 = CInt(Sections(155).Col(0))
 			DefaultPointStyle.ShowSection20 = CInt(Sections(156).Col(0))
 			DefaultPointStyle.ShowSection21 = CInt(Sections(157).Col(0))
-			ValidateValue(Sections(71).Col(0), 0, 1, 0, 100, DefaultPointStyle.Alpha, FooterHeight)
+			ReadBoundedValue(Sections(71).Col(0), 0, 1, 0, 100, DefaultPointStyle.Alpha, FooterHeight)
 			' This converts the entered confidence percentage to an alpha. For example, 95 becomes
 			' (100-95)/100 = 0.05.
 			DefaultPointStyle.Alpha = (100 - DefaultPointStyle.Alpha) / 100
-			ValidateValue(Sections(72).Col(0), 0, 1, 0, 0.5, DefaultPointStyle.TestAlpha, HeaderHeight)
-			' ValidateValue returns a status in its last argument, and any positive value rejects
+			ReadBoundedValue(Sections(72).Col(0), 0, 1, 0, 0.5, DefaultPointStyle.TestAlpha, HeaderHeight)
+			' ReadBoundedValue returns a status in its last argument, and any positive value rejects
 			' the option. Both checks run before either is tested, so one message covers both
 			' fields.
 			If FooterHeight + HeaderHeight > 0 Then
 				AxisLabel = StringTable.GetString(1247886)
 				GoTo ShowMessage
 			End If
-			ValidateValue(Sections(76).Col(0), 0, 1, 0, 1, DefaultPointStyle.Bounds1.UpBound, HeaderHeight)
+			ReadBoundedValue(Sections(76).Col(0), 0, 1, 0, 1, DefaultPointStyle.Bounds1.UpBound, HeaderHeight)
 			If HeaderHeight > 0 Then
 				AxisLabel = StringTable.GetString(1009452)
 				GoTo ShowMessage
 			End If
 			If DefaultPointStyle.ShowSection6 <> 0 Then
-				ValidateValue(Sections(76).Col(0), 0, 0, -1, 0, DefaultPointStyle.Bounds2.LowBound, HeaderHeight)
+				ReadBoundedValue(Sections(76).Col(0), 0, 0, -1, 0, DefaultPointStyle.Bounds2.LowBound, HeaderHeight)
 				If HeaderHeight > 0 Then
 					AxisLabel = StringTable.GetString(1278714)
 					GoTo ShowMessage
 				End If
-				ValidateValue(Sections(161).Col(0), 0, 0, 0, 1, DefaultPointStyle.Bounds2.UpBound, HeaderHeight)
+				ReadBoundedValue(Sections(161).Col(0), 0, 0, 0, 1, DefaultPointStyle.Bounds2.UpBound, HeaderHeight)
 				If HeaderHeight > 0 Then
 					AxisLabel = StringTable.GetString(1278813)
 					GoTo ShowMessage
 				End If
 			End If
 			If DefaultPointStyle.ShowSection7 <> 0 Then
-				ValidateValue(Sections(158).Col(0), 0, 0, -1, 1, DefaultPointStyle.Bounds3.UpBound, HeaderHeight)
+				ReadBoundedValue(Sections(158).Col(0), 0, 0, -1, 1, DefaultPointStyle.Bounds3.UpBound, HeaderHeight)
 				If HeaderHeight > 0 Then
 					AxisLabel = StringTable.GetString(1278910)
 					GoTo ShowMessage
@@ -104,19 +104,19 @@ Namespace Reporting
 				DefaultPointStyle.Bounds3.LowBound = -DefaultPointStyle.Bounds3.UpBound
 			End If
 			If DefaultPointStyle.ShowSection20 <> 0 Then
-				ValidateValue(Sections(159).Col(0), 0, 0, -1, 0, DefaultPointStyle.Bounds4.LowBound, HeaderHeight)
+				ReadBoundedValue(Sections(159).Col(0), 0, 0, -1, 0, DefaultPointStyle.Bounds4.LowBound, HeaderHeight)
 				If HeaderHeight > 0 Then
 					AxisLabel = StringTable.GetString(1278714)
 					GoTo ShowMessage
 				End If
-				ValidateValue(Sections(162).Col(0), 0, 0, 0, 1, DefaultPointStyle.Bounds4.UpBound, HeaderHeight)
+				ReadBoundedValue(Sections(162).Col(0), 0, 0, 0, 1, DefaultPointStyle.Bounds4.UpBound, HeaderHeight)
 				If HeaderHeight > 0 Then
 					AxisLabel = StringTable.GetString(1278813)
 					GoTo ShowMessage
 				End If
 			End If
 			If DefaultPointStyle.ShowSection21 <> 0 Then
-				ValidateValue(Sections(160).Col(0), 0, 0, -1, 1, DefaultPointStyle.Bounds5.UpBound, HeaderHeight)
+				ReadBoundedValue(Sections(160).Col(0), 0, 0, -1, 1, DefaultPointStyle.Bounds5.UpBound, HeaderHeight)
 				If HeaderHeight > 0 Then
 					AxisLabel = StringTable.GetString(1278910)
 					GoTo ShowMessage
@@ -151,8 +151,8 @@ Namespace Reporting
 			DefaultPointStyle.Bounds5.Alpha = DefaultPointStyle.TestAlpha
 			DefaultPointStyle.Bounds5.Z = Math.Abs(NormalDistribution.ComputeNormalQuantile(DefaultPointStyle.TestAlpha))
 
-			ValidateValue(Sections(84).Col(0), 1, 1, 0, 1, DefaultPointStyle.LowerLimit, FooterHeight)
-			ValidateValue(Sections(85).Col(0), 1, 1, 0, 1, DefaultPointStyle.UpperLimit, HeaderHeight)
+			ReadBoundedValue(Sections(84).Col(0), 1, 1, 0, 1, DefaultPointStyle.LowerLimit, FooterHeight)
+			ReadBoundedValue(Sections(85).Col(0), 1, 1, 0, 1, DefaultPointStyle.UpperLimit, HeaderHeight)
 			If FooterHeight + HeaderHeight > 0 Then
 				AxisLabel = StringTable.GetString(1248011)
 				GoTo ShowMessage
@@ -201,7 +201,7 @@ Namespace Reporting
 			DefaultPointStyle.SubTitle = LinePlotParms.ReportSubTitle
 			LinePlotParms.PlotSubtitle = ""
 			DefaultPointStyle.PointCount = LinePlotParms.NumSurvivors + 1
-			ValidateValue(Sections(9).Col(0), 0, 1, 0, 1, DefaultPointStyle.TestOptions.Tolerance, HeaderHeight)
+			ReadBoundedValue(Sections(9).Col(0), 0, 1, 0, 1, DefaultPointStyle.TestOptions.Tolerance, HeaderHeight)
 			If HeaderHeight > 0 Then
 				AxisLabel = StringTable.GetString(1248207)
 				GoTo ShowMessage
@@ -266,28 +266,28 @@ Namespace Reporting
 
 			If DefaultPointStyle.ShowReport107 <> 0 Then
 				DefaultPointStyle.TestOptions.Test1On = 1
-				ValidateValue(Sections(9).Col(0), 0, 1, 0, 1, DefaultPointStyle.TestOptions.Test1Value, HeaderHeight)
+				ReadBoundedValue(Sections(9).Col(0), 0, 1, 0, 1, DefaultPointStyle.TestOptions.Test1Value, HeaderHeight)
 			Else
 				DefaultPointStyle.TestOptions.Test1On = 0
 			End If
 			If DefaultPointStyle.ShowReport111 <> 0 Then
 				DefaultPointStyle.TestOptions.Test2On = 1
-				ValidateValue(Sections(135).Col(0), 0, 1, 0, 1, DefaultPointStyle.TestOptions.Test2Value, HeaderHeight)
+				ReadBoundedValue(Sections(135).Col(0), 0, 1, 0, 1, DefaultPointStyle.TestOptions.Test2Value, HeaderHeight)
 			Else
 				DefaultPointStyle.TestOptions.Test2On = 0
 			End If
 			If DefaultPointStyle.ShowReport112 <> 0 Then
 				DefaultPointStyle.TestOptions.Test3On = 1
-				ValidateValue(Sections(125).Col(0), 0, 1, 0, 1, DefaultPointStyle.TestOptions.Test3Value, HeaderHeight)
+				ReadBoundedValue(Sections(125).Col(0), 0, 1, 0, 1, DefaultPointStyle.TestOptions.Test3Value, HeaderHeight)
 				DefaultPointStyle.RangeMode = CInt(Sections(118).Col(0))
 				' With RangeMode 0, four single values are read and the high and low values must
 				' differ by at least 1e-8. On success the list parsing below is skipped. Any other
 				' mode reads a list from Sections(11) instead.
 				If DefaultPointStyle.RangeMode = 0 Then
-					ValidateValue(Sections(126).Col(0), 0, 1, 0, 1.0E+100, DefaultPointStyle.RangeLow, HeaderHeight)
-					ValidateValue(Sections(127).Col(0), 0, 1, 0, 1.0E+100, DefaultPointStyle.RangeValue2, HeaderHeight)
-					ValidateValue(Sections(128).Col(0), 0, 1, 0, 1.0E+100, DefaultPointStyle.RangeValue3, HeaderHeight)
-					ValidateValue(Sections(129).Col(0), 0, 1, 0, 1.0E+100, DefaultPointStyle.RangeHigh, HeaderHeight)
+					ReadBoundedValue(Sections(126).Col(0), 0, 1, 0, 1.0E+100, DefaultPointStyle.RangeLow, HeaderHeight)
+					ReadBoundedValue(Sections(127).Col(0), 0, 1, 0, 1.0E+100, DefaultPointStyle.RangeValue2, HeaderHeight)
+					ReadBoundedValue(Sections(128).Col(0), 0, 1, 0, 1.0E+100, DefaultPointStyle.RangeValue3, HeaderHeight)
+					ReadBoundedValue(Sections(129).Col(0), 0, 1, 0, 1.0E+100, DefaultPointStyle.RangeHigh, HeaderHeight)
 					If Math.Abs(DefaultPointStyle.RangeHigh - DefaultPointStyle.RangeLow) < 0.00000001 Then
 						AxisLabel = StringTable.GetString(1249096)
 						GoTo ShowMessage
@@ -308,7 +308,7 @@ ReadCurveOption:
 				DefaultPointStyle.TestOptions.Test3On = 0
 			End If
 			If DefaultPointStyle.ShowReport114 Or DefaultPointStyle.ShowReport115 Then
-				ValidateValue(Sections(139).Col(0), 0, 1, 0, 1, DefaultPointStyle.SmoothingValue, HeaderHeight)
+				ReadBoundedValue(Sections(139).Col(0), 0, 1, 0, 1, DefaultPointStyle.SmoothingValue, HeaderHeight)
 			End If
 
 			DefaultPointStyle.GroupFactors = New Factors.FactorType(1) {}
