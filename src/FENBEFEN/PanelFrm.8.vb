@@ -516,16 +516,16 @@ Partial Public NotInheritable Class PanelFrm
                             Dim ReportBuilder6 As New Reporting.ReportBuilder6
                             ReportBuilder6.BuildModel(ProcIdNum, ControlDefs, Me)
                         Case 157
-                            Dim ReportBuilder14 As New Reporting.ReportBuilder14
-                            ReportBuilder14.LoadModelSettings(ProcIdNum, ControlDefs, Me)
+                            Dim ReportBuilder5 As New Reporting.ReportBuilder5
+                            ReportBuilder5.BuildModel(ProcIdNum, ControlDefs, Me)
 
                         Case 158
-                            Dim ReportBuilder22 As New Reporting.ReportBuilder22
-                            ReportBuilder22.BuildModel(ProcIdNum, ControlDefs, Me)
+                            Dim ReportBuilder5 As New Reporting.ReportBuilder5
+                            ReportBuilder5.BuildModel(ProcIdNum, ControlDefs, Me)
 
                         Case 159
-                            Dim ReportBuilder24 As New Reporting.ReportBuilder24
-                            ReportBuilder24.BuildModelFromSheet(ProcIdNum, ControlDefs, Me)
+                            Dim ReportBuilder5 As New Reporting.ReportBuilder5
+                            ReportBuilder5.BuildModel(ProcIdNum, ControlDefs, Me)
 
                         Case 160
                             Dim ReportWriter As New Reporting.ReportWriter
@@ -949,8 +949,8 @@ Partial Public NotInheritable Class PanelFrm
                             Dim AnalysisState As New Reporting.AnalysisState
                             AnalysisState.LoadModelFromPanel(ProcIdNum, ControlDefs, Me)
                         Case 382
-                            Dim ReportBuilder14 As New Reporting.ReportBuilder14
-                            ReportBuilder14.LoadModelSettings(ProcIdNum, ControlDefs, Me)
+                            Dim ReportBuilder5 As New Reporting.ReportBuilder5
+                            ReportBuilder5.BuildModel(ProcIdNum, ControlDefs, Me)
 
                         Case 383
                             Dim RegressionReportWriter As New Reporting.RegressionReportWriter

@@ -663,27 +663,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedures 157, 382: the class is here, its entry is not.</summary>
-    Partial Class ReportBuilder14
-        Friend Sub LoadModelSettings(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder14) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 158: the class is here, its entry is not.</summary>
-    Partial Class ReportBuilder22
-        Friend Sub BuildModel(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder22) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 159: the class is here, its entry is not.</summary>
-    Partial Class ReportBuilder24
-        Friend Sub BuildModelFromSheet(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder24) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 179: the class is here, its entry is not.</summary>
     Partial Class PlotReportBuilder
         Friend Sub PopulateForm(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -723,13 +702,6 @@ Namespace Reporting
     Partial Class FitReportWriter
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (FitReportWriter) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 373: the class is here, its entry is not.</summary>
-    Partial Class ReportBuilder5
-        Friend Sub BuildModel(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder5) is not in this build")
         End Sub
     End Class
 
