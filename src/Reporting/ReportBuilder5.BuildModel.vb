@@ -59,6 +59,7 @@ Namespace Reporting
 
                 .AlphaTests = MathHelper.ReadDouble(cells(207).Values(0))
                 .AlphaAssumptions = MathHelper.ReadDouble(cells(100).Values(0))
+                .ConfLevel = 1 - .AlphaTests
                 .ConfLevelStr = Format(100 * (1 - .AlphaTests), StringTable.GetString(896481))
                 .AlphaTestsStr = Format(100 * .AlphaTests, StringTable.GetString(896481))
                 .AlphaAssumptionsStr = Format(100 * .AlphaAssumptions, StringTable.GetString(896481))

@@ -120,6 +120,7 @@ Partial Friend NotInheritable Class ReportBuilder6
         'What are alpha, 1-alpha, and their labels?
         _regressionModel.AlphaTests = MathHelper.ReadDouble(_dataBlocks(207).Values(0))
         _regressionModel.AlphaAssumptions = MathHelper.ReadDouble(_dataBlocks(100).Values(0))
+        _regressionModel.ConfLevel = 1 - _regressionModel.AlphaTests
 
         ' With AlphaTests 0.05, the confidence label is formatted from 95 and the test label from
         ' 5.
