@@ -257,8 +257,8 @@ Partial Friend NotInheritable Class XbarChartBuilder
             Call ChartCalculator.GetFixedMean(36, 37, 38, _chartParams.FixedMeanInt, _chartParams.fixedxbar, _annotationItems)
             Call ChartCalculator.GetFixedSigma(_axisCount, 40, 41, _columnCount, _chartParams.FixedSigma, _annotationItems)
         Else
-            Call ChartCalculator.GetStageValues(1, 36, 37, 38, _chartParams.FixedMeanInt, _sectionDepths, _sectionId, _firstIndex, _annotationItems)
-            Call ChartCalculator.GetStageValues(2, _axisCount, 40, 41, _columnCount, _sectionWidths, _sectionId, _secondIndex, _annotationItems)
+            Call ChartCalculator.ReadStageValues(1, 36, 37, 38, _chartParams.FixedMeanInt, _sectionDepths, _sectionId, _firstIndex, _annotationItems)
+            Call ChartCalculator.ReadStageValues(2, _axisCount, 40, 41, _columnCount, _sectionWidths, _sectionId, _secondIndex, _annotationItems)
         End If
         ' get the fixed mean
         _thirdIndex = _chartParams.FixedMeanInt

@@ -11,8 +11,8 @@ Partial Friend NotInheritable Class XbarChartBuilder
 	Private Sub CalculateXbarChart()
 		' The span to read covers both the calculation rows and the chart rows, so points plotted
 		' outside the calculation range are still loaded.
-		ParseRowRange(_chartParams.RowStop, _chartParams.CalcRows)
-		ParseRowRange(_chartParams.RowStop, _chartParams.ChartRows)
+		ControlChartRules.SetRowRange(_chartParams.RowStop, _chartParams.CalcRows)
+		ControlChartRules.SetRowRange(_chartParams.RowStop, _chartParams.ChartRows)
 		_chartParams.First = _chartParams.CalcRows.First
 		_chartParams.Last = _chartParams.CalcRows.Last
 		If _chartParams.ChartRows.Last > _chartParams.Last Then

@@ -189,7 +189,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 				' Each column pass scans every observation, so the loop costs SubgroupTotal ×
 				' obscount.
 				If ColumnIndex = Abs(ChartTypes(_barCount).Segment) Then
-					EvaluateRunRules(ColumnIndex, _barCount, SubIndex, _chartParams, _meanTable, SigmaMultiplierTable, CenterTable, F1CenterTable, ChartTypes, _axisIndices, _panelForm)
+					ControlChartRules.ApplyChartRules(ColumnIndex, _barCount, SubIndex, _chartParams, _meanTable, SigmaMultiplierTable, CenterTable, F1CenterTable, ChartTypes, _axisIndices, _panelForm)
 
 					' Only the lowest-numbered flag that is set is recorded for the bar.
 					For _panelIndex = 1 To _rulerIndex

@@ -228,8 +228,8 @@ Namespace Reporting
                 ChartCalculator.GetFixedMean(36, 37, 38, ChartParameters.FixedMeanInt, ChartParameters.fixedxbar, ChartRecords)
                 ChartCalculator.GetFixedSigma(_mode, 40, 41, _decimalPlaces, ChartParameters.FixedSigma, ChartRecords)
             Else
-                ChartCalculator.GetStageValues(1, 36, 37, 38, ChartParameters.FixedMeanInt, _bandValues, _colEnd, _sampleIndex, ChartRecords)
-                ChartCalculator.GetStageValues(2, _mode, 40, 41, _decimalPlaces, _bandWeights, _colEnd, _sampleTotal, ChartRecords)
+                ChartCalculator.ReadStageValues(1, 36, 37, 38, ChartParameters.FixedMeanInt, _bandValues, _colEnd, _sampleIndex, ChartRecords)
+                ChartCalculator.ReadStageValues(2, _mode, 40, 41, _decimalPlaces, _bandWeights, _colEnd, _sampleTotal, ChartRecords)
             End If
             ' Copies FixedMeanInt and _mode now, because both are overwritten before the second
             ' chart is built.

@@ -6,8 +6,8 @@ Partial Friend NotInheritable Class XbarChartBuilder2
 	''' per segment, then computes limits and counts violations.
 	''' </summary>
 	Private Sub BuildXbarChart()
-ApplyRowStop(ChartParameters.RowStop, ChartParameters.CalcRows)
-ApplyRowStop(ChartParameters.RowStop, ChartParameters.ChartRows)
+ControlChartRules.SetRowRange(ChartParameters.RowStop, ChartParameters.CalcRows)
+ControlChartRules.SetRowRange(ChartParameters.RowStop, ChartParameters.ChartRows)
 ' The rows read span both the calculation rows and the charted rows, so points charted outside the
 ' calculation range still get statistics.
 ChartParameters.First = ChartParameters.CalcRows.First

@@ -84,7 +84,7 @@ Namespace Reporting
                     ' The segment's sign is ignored. A point belongs to the chart whose index
                     ' equals the absolute segment number.
                     If ChartIndex = Math.Abs(ChartStatistics(PointIndex).Segment) Then
-                        EvaluatePoint(ChartIndex, PointIndex, ColumnIndex, ChartParameters, MeanAdjustTable, SigmaFactorTable, MeanTable, AlternateMeanTable, ChartStatistics, _plotLabelIndex, ChartPanel)
+                        ControlChartRules.ApplyChartRules(ChartIndex, PointIndex, ColumnIndex, ChartParameters, MeanAdjustTable, SigmaFactorTable, MeanTable, AlternateMeanTable, ChartStatistics, _plotLabelIndex, ChartPanel)
 
                         ' Exit For keeps only the lowest-numbered test that fired, so a point
                         ' records one test number however many fire.

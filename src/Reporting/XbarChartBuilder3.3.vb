@@ -7,9 +7,9 @@ Namespace Reporting
             'Subroutine to create the arrays for the calculations
 
             ' Find the starting and ending rows for chart and calc
-            CalcChartStartStop(_chartParams.RowStop, _chartParams.CalcRows)
+            ControlChartRules.SetRowRange(_chartParams.RowStop, _chartParams.CalcRows)
             ' The calc and chart row windows are both derived from the same stop row.
-            CalcChartStartStop(_chartParams.RowStop, _chartParams.ChartRows)
+            ControlChartRules.SetRowRange(_chartParams.RowStop, _chartParams.ChartRows)
             ' Reset first and last to chart or calc row
             _chartParams.First = _chartParams.CalcRows.First
             ' First and Last become the union of the calc and chart windows, so reading covers

@@ -143,7 +143,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
                     NoteWriter.AppendText(_panelForm.RichTextBox_Notes, (StringTable.GetString(570922)) & (_subgroupIndex))
                 End If
                 If FirstSection = System.Math.Abs(BarTypes(_subgroupIndex).Segment) Then
-                    EvaluateSpecialCauses(FirstSection, _subgroupIndex, ColumnCursor, _chartParams, SecondTable,
+                    ControlChartRules.ApplyChartRules(FirstSection, _subgroupIndex, ColumnCursor, _chartParams, SecondTable,
                                 FirstMatrix, CenterTable, MeanTable, BarTypes, SlopeIndexes, _panelForm)
                     ' Only the lowest-numbered rule that fired is recorded.
                     For RunCount = 1 To SecondRow

@@ -238,11 +238,11 @@ Partial Friend NotInheritable Class XbarChartBuilder3
 		' A non-zero saved value is shifted up by one, for example 2 becomes 3. A 0 stays 0.
 		If CenterCount > 0 Then CenterCount = CenterCount + 1
 		If _chartParams.StageType = 0 Then
-			Call ChartCalculator.InputMeanItems(36, 37, 38, _chartParams.FixedMeanInt, _chartParams.fixedxbar, RulerInfos)
-			Call ChartCalculator.InputSigmaItems(CenterCount, 40, 41, SecondCount, _chartParams.FixedSigma, RulerInfos)
+			Call ChartCalculator.ReadFixedMean(36, 37, 38, _chartParams.FixedMeanInt, _chartParams.fixedxbar, RulerInfos)
+			Call ChartCalculator.ReadFixedSigma(CenterCount, 40, 41, SecondCount, _chartParams.FixedSigma, RulerInfos)
 		Else
-			Call ChartCalculator.InputStageItems(1, 36, 37, 38, _chartParams.FixedMeanInt, UpperSeries, FourthLevel, FirstRank, RulerInfos)
-			Call ChartCalculator.InputStageItems(2, CenterCount, 40, 41, SecondCount, LowerSeries, FourthLevel, SecondRank, RulerInfos)
+			Call ChartCalculator.ReadStageValues(1, 36, 37, 38, _chartParams.FixedMeanInt, UpperSeries, FourthLevel, FirstRank, RulerInfos)
+			Call ChartCalculator.ReadStageValues(2, CenterCount, 40, 41, SecondCount, LowerSeries, FourthLevel, SecondRank, RulerInfos)
 		End If
 		' These keep the first-pass values. FixedMeanInt and CenterCount are overwritten before
 		' the second pass.
