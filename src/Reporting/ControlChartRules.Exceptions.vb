@@ -65,5 +65,35 @@ Partial Module ControlChartRules
       ReportPrinter.WriteBlankLine(he)
    End Sub
 
+   ''' <summary>
+   ''' The points of an attribute chart's (p, np, c, u) segment that fall outside their primary
+   ''' limits: row, statistic, lower and upper limit and name, under the segment's first and last
+   ''' data rows; a segment without such a point says so, as the Xbar charts' exception grid does.
+   ''' </summary>
+   Public Sub WriteLimitExceptions(ByVal segment As Integer, ByRef parms As ChartTypes.QCXbarParmsType, ByRef xbars() As ChartTypes.Xbartype, ByRef names() As String, ByVal firstRow As Integer, ByVal lastRow As Integer, ByVal decimals As Integer, ByRef rulers() As ReportTypes.RulerType, ByRef sectionCount As Integer, ByRef sections() As ReportTypes.SectionListType, ByRef he As ReportTypes.HeType)
+      Dim written As Integer
+      Dim title As String = StringTable.GetString(924095) & StringTable.GetString(987166) & firstRow & StringTable.GetString(920361) & lastRow
+      ReportPrinter.AddSectionEntry(128, 28, sectionCount, sections)
+      he.TitleRuler = rulers(6)
+      ReportPrinter.WriteTitleBlock(he)
+      ReportPrinter.ApplyTabStops(rulers(1), he)
+      ReportPrinter.ApplyFormatting(he, 1, 1)
+      he.FirstSectionTitle = 1
+      ReportPrinter.WriteSection(title, title, 0, he)
+      ReportPrinter.ApplyTabStops(rulers(4), he)
+      ReportPrinter.Invoke(StringTable.GetString(83639), 0, Choose(parms.ChartType + 1, "p", "np", "c", "u"), 0, "LCL", 0, "UCL", 0, StringTable.GetString(141346), 0, he)
+      ReportPrinter.ApplyFormatting(he, 0, 0)
+      If parms.PrimaryFlag <> 0 Then
+         For point As Integer = 1 To parms.obscount
+            If segment = Math.Abs(xbars(point).Segment) AndAlso (xbars(point).SSTotal > xbars(point).XPriLimits.Upper Or xbars(point).SSTotal < xbars(point).XPriLimits.Lower) Then
+               written += 1
+               ReportPrinter.Invoke(xbars(point).Row, 0, xbars(point).SSTotal, decimals, xbars(point).XPriLimits.Lower, decimals, xbars(point).XPriLimits.Upper, decimals, names(point), 0, he)
+            End If
+         Next point
+      End If
+      If written = 0 Then ReportPrinter.WriteCells(StringTable.GetString(988679), 0, he)
+      ReportPrinter.WriteBlankLine(he)
+   End Sub
+
 End Module
 End Namespace

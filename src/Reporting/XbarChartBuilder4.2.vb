@@ -20,7 +20,7 @@ Partial Friend NotInheritable Class XbarChartBuilder4
 		 XbarLimitCalculator.ResetParameters(QcParams)
 		 FitArrayHelper.InitializeScatterPlots(1, ScatterPlots)
 
-		 Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
+		 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 		 ReportSettings.RulerCounter = 0
 		 QcParams.Program = 1
 		 ReDim Labels(2)
@@ -184,9 +184,9 @@ Partial Friend NotInheritable Class XbarChartBuilder4
         If QcParams.StageType = 0 Then
             ' Unstaged charts load one fixed mean. Staged charts load per-stage values using the
             ' current Level.
-            ChartCalculator.LoadFixedMean(33, 34, 35, QcParams.FixedMeanInt, QcParams.fixedxbar, Entries)
+            ChartCalculator.ReadFixedMean(33, 34, 35, QcParams.FixedMeanInt, QcParams.fixedxbar, Entries)
         Else
-            ChartCalculator.LoadStagedFixedMean(1, 33, 34, 35, QcParams.FixedMeanInt, Samples, Level, Seed, Entries)
+            ChartCalculator.ReadStageValues(1, 33, 34, 35, QcParams.FixedMeanInt, Samples, Level, Seed, Entries)
         End If
         ' Budget keeps the fixed-mean setting loaded from entries 33 to 35, because the second
         ' pass forces FixedMeanInt to 1.
@@ -533,12 +533,12 @@ Partial Friend NotInheritable Class XbarChartBuilder4
 QuitTest:
 
         ReportPrinter.RefreshPageDisplay(True)
-        Cursor.Current = System.Windows.Forms.Cursors.Default
+        System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         Exit Sub
 
 ErrorHandler:  'Error Trapping
 
-        Cursor.Current = System.Windows.Forms.Cursors.Default
+        System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         StringSplitter.ShowFatalError()
 
         ' Resume clears the error state before the normal exit code runs, so the page is still
@@ -546,7 +546,7 @@ ErrorHandler:  'Error Trapping
         Resume QuitTest
 
 4:
-        Cursor.Current = System.Windows.Forms.Cursors.Default
+        System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         MsgBox(FormatString)
 
     End Sub

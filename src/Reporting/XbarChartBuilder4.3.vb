@@ -7,8 +7,8 @@ Partial Friend NotInheritable Class XbarChartBuilder4
     ''' stage has no usable data.
     ''' </summary>
     Private Sub ComputeChartData()
-        BuildRowRange(QcParams.RowStop, QcParams.CalcRows)
-        BuildRowRange(QcParams.RowStop, QcParams.ChartRows)
+        ControlChartRules.SetRowRange(QcParams.RowStop, QcParams.CalcRows)
+        ControlChartRules.SetRowRange(QcParams.RowStop, QcParams.ChartRows)
         ' The scanned span covers both the calculation rows and the charted rows, so charted rows
         ' outside the calculation stages still become points.
         QcParams.First = QcParams.CalcRows.First

@@ -8,8 +8,8 @@ Namespace Reporting
         ''' early, leaving later arrays partly filled.
         ''' </summary>
         Private Sub ComputeChartData()
-            ApplyRowStop(_chartParams.RowStop, _chartParams.CalcRows)
-            ApplyRowStop(_chartParams.RowStop, _chartParams.ChartRows)
+            ControlChartRules.SetRowRange(_chartParams.RowStop, _chartParams.CalcRows)
+            ControlChartRules.SetRowRange(_chartParams.RowStop, _chartParams.ChartRows)
             _chartParams.First = _chartParams.CalcRows.First
             _chartParams.Last = _chartParams.CalcRows.Last
             ' First..Last spans both the calculation rows and the chart rows, so charted rows

@@ -199,7 +199,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
                 End If
 
                 If _rowIndex = Math.Abs(XbarPoints(_segmentIndex).Segment) Then
-                    ApplyRules(_rowIndex, _segmentIndex, Anchor, _parameters, Correlation, _sigmaTable, ControlLimitTable, Jacobian, XbarPoints, Routes, _panel)
+                    ControlChartRules.ApplyChartRules(_rowIndex, _segmentIndex, Anchor, _parameters, Correlation, _sigmaTable, ControlLimitTable, Jacobian, XbarPoints, Routes, _panel)
 
 
                     ' Only the first rule index with a nonzero entry in Routes is stored;

@@ -11,8 +11,8 @@ Partial Friend NotInheritable Class XbarChartCalculator
     ''' </summary>
     Private Sub BuildXbarChart()
         'find range of rows to scan for subgroup line chart and subgroup points over all segments
-        FindRowRange(_parameters.RowStop, _parameters.CalcRows) 'find start and stop
-        FindRowRange(_parameters.RowStop, _parameters.ChartRows)
+        ControlChartRules.SetRowRange(_parameters.RowStop, _parameters.CalcRows) 'find start and stop
+        ControlChartRules.SetRowRange(_parameters.RowStop, _parameters.ChartRows)
         'get max and min rows
         _parameters.First = _parameters.CalcRows.First
         _parameters.Last = _parameters.CalcRows.Last
@@ -33,7 +33,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
         ' NumVars must be set before Upper is sized below. For stats input it keeps its existing
         ' value.
         If _parameters.InputType = 0 Then 'subgroup data input
-            FindSegments() 'check and find segments, get segment limits
+            CalcSubgroupSize() 'check and find segments, get segment limits
             BuildSubgroupMatrix()
             _parameters.NumVars = _parameters.SubgroupSize
         End If
