@@ -9079,6 +9079,8 @@ Partial Public NotInheritable Class OutputFrm
         Me.ZoomTrackBar.Location = New System.Drawing.Point(3540, 2)
         Me.ZoomTrackBar.Size = New System.Drawing.Size(120, 28)
         Me.ZoomTrackBar.Name = "ZoomTrackBar"
+        Me.ZoomTrackBar.Minimum = 100
+        Me.ZoomTrackBar.Maximum = 1900
         '
         'Button
         '

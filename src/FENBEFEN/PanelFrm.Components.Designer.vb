@@ -506,6 +506,8 @@ Partial Public NotInheritable Class PanelFrm
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me._components = New System.ComponentModel.Container()
+        Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me._components)
+        Me.RichTextBox_Notes = New System.Windows.Forms.RichTextBox()
         Me.MenuStrip1 = New System.Windows.Forms.MenuStrip()
         Me.Context_Edit_Spreadsheet = New System.Windows.Forms.ContextMenuStrip()
         Me.RecentList = New System.Windows.Forms.ContextMenuStrip()

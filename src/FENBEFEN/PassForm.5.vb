@@ -102,14 +102,14 @@ Partial Public NotInheritable Class PassForm
         Me.SelectNode(CStr(1))
         ' Clears the highlight, so a tree node is not shown as selected while a top-level list is
         ' open.
-        ProcedureTree.SelectedNode = Nothing
+        TV1.SelectedNode = Nothing
 
     End Sub
 
     Private Sub OnCategoryTwoClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         Me.SelectNode(CStr(2))
-        ProcedureTree.SelectedNode = Nothing
+        TV1.SelectedNode = Nothing
         ExportMenuItem.Text = "Add to Favorites"
 
     End Sub
@@ -117,7 +117,7 @@ Partial Public NotInheritable Class PassForm
     Private Sub OnCategoryThreeClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         Me.SelectNode(CStr(3))
-        ProcedureTree.SelectedNode = Nothing
+        TV1.SelectedNode = Nothing
         ExportMenuItem.Text = "Add to Favorites"
 
     End Sub
@@ -199,7 +199,7 @@ Partial Public NotInheritable Class PassForm
         Node.Name = ButtonCaption
         Node.Tag = ButNum
 
-        ProcedureTree.Nodes.Add(Node)
+        TV1.Nodes.Add(Node)
 
         AddedRootNode = Node
 
@@ -230,7 +230,7 @@ Partial Public NotInheritable Class PassForm
 
     End Sub
 
-    Private Sub OnTreeNodeMouseSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs)
+    Private Sub OnTreeNodeMouseSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles TV1.AfterSelect
 
         ' Only mouse picks are handled; setting SelectedNode in code does not select a node again
         ' through here.

@@ -33,7 +33,6 @@ Partial Public NotInheritable Class PassForm
     Friend WithEvents PASSHelpLinkLbl As RENLEVO1.LabelNC
     Friend WithEvents PrimaryFocusControl As RENLEVO1.PanelNC
     Friend WithEvents ProcKeyword As RENLEVO1.ComboBoxNC
-    Friend WithEvents ProcedureTree As System.Windows.Forms.TreeView
     Friend WithEvents SecondaryFocusControl As RENLEVO1.PanelNC
     Friend WithEvents SourceMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents TV1 As System.Windows.Forms.TreeView
@@ -161,6 +160,7 @@ Partial Public NotInheritable Class PassForm
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me._components = New System.ComponentModel.Container()
+        Me.ToolTipNC1 = New RENLEVO1.ToolTipNC()
         Me.MainMenu = New System.Windows.Forms.MenuStrip()
         Me.ContextMenuStrip1 = New System.Windows.Forms.ContextMenuStrip()
         Me.ContextMenuStripLeftButtons = New System.Windows.Forms.ContextMenuStrip()
@@ -1294,7 +1294,6 @@ Partial Public NotInheritable Class PassForm
         Me.PrimaryFocusControl = New RENLEVO1.PanelNC()
         Me.PrintButton = New RENLEVO1.ButtonOrange()
         Me.ProcKeyword = New RENLEVO1.ComboBoxNC()
-        Me.ProcedureTree = New System.Windows.Forms.TreeView()
         Me.SaveButton = New RENLEVO1.ButtonOrange()
         Me.SecondaryFocusControl = New RENLEVO1.PanelNC()
         Me.TV1 = New System.Windows.Forms.TreeView()
@@ -6936,12 +6935,6 @@ Partial Public NotInheritable Class PassForm
         Me.ProcKeyword.Size = New System.Drawing.Size(160, 24)
         Me.ProcKeyword.Name = "ProcKeyword"
         '
-        'ProcedureTree
-        '
-        Me.ProcedureTree.Location = New System.Drawing.Point(2154, 2)
-        Me.ProcedureTree.Size = New System.Drawing.Size(100, 28)
-        Me.ProcedureTree.Name = "ProcedureTree"
-        '
         'SaveButton
         '
         Me.SaveButton.Location = New System.Drawing.Point(2258, 2)
@@ -7098,7 +7091,6 @@ Partial Public NotInheritable Class PassForm
         Me.MainTopPnl.Controls.Add(Me.PrimaryFocusControl)
         Me.MainTopPnl.Controls.Add(Me.PrintButton)
         Me.MainTopPnl.Controls.Add(Me.ProcKeyword)
-        Me.MainTopPnl.Controls.Add(Me.ProcedureTree)
         Me.MainTopPnl.Controls.Add(Me.SaveButton)
         Me.MainTopPnl.Controls.Add(Me.SecondaryFocusControl)
         Me.MainTopPnl.Controls.Add(Me.TreeView1)
