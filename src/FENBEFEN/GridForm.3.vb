@@ -137,6 +137,7 @@ Partial Public Class GridForm
         AddMenuHandler(Menu_Window.DropDownItems, AddressOf MenuSetup.HandleWindowMenuClick)
         AddMenuHandler(Menu_Help.DropDownItems, AddressOf MenuSetup.HandleHelpMenuClick)
         AddMenuHandler(Menu_Tools.DropDownItems, AddressOf MenuSetup.HandleToolsMenuClick)
+        ReportPrinter.InitializeForms()
         GrdFrmLoadedFlag = True
     End Sub
 
