@@ -209,12 +209,12 @@ Partial Public NotInheritable Class PassForm
         ' Key starts with 1001 slots. Once only one free slot is left it grows by another 1000, so
         ' the write at NumWords always fits.
         ReDim Key(1000)
-        Dim NumWords As Integer = 0
+        Dim NumWords As Integer = 1
         For i = 1 To ReportSettings.ProcCount
             ' Terms start at index 1, so a length of 1 means the procedure has no terms.
-            If _categoryItems(i).Descriptions.Length > 1 Then
-                For j = 1 To _categoryItems(i).Descriptions.Length - 1
-                    Key(NumWords) = _categoryItems(i).Descriptions(j)
+            If _categoryItems(i).Message.Length > 1 Then
+                For j = 1 To _categoryItems(i).Message.Length - 1
+                    Key(NumWords) = _categoryItems(i).Message(j)
                     NumWords += 1
                     If NumWords = Key.Length - 1 Then
                         ReDim Preserve Key(Key.Length + 1000)

@@ -9,7 +9,6 @@ Partial Module ConfidenceLimits
     ''' Search words of one procedure; entries run from index 1.
     ''' </summary>
     <Serializable()> Structure CategoryItem
-        Dim Descriptions() As String
         Dim Message() As String
     End Structure
 
