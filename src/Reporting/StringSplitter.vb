@@ -101,7 +101,7 @@ Partial Module StringSplitter
     ''' </summary>
     Function SplitWords(ByVal text As String, ByRef parts() As String) As Integer
         Dim found As New List(Of String)
-        Dim work As String = Replace(If(text, ""), StringTable.GetString(50054), " ")
+        Dim work As String = If(text, "").Replace(StringTable.GetString(50054), " ")
         Dim current As New Text.StringBuilder
         Dim quoted As Boolean
         For Each c As Char In work
