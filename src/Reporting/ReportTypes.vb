@@ -106,12 +106,10 @@ Partial Module ReportTypes
         Public ColorCode As Integer
         Public ColorNumber As Integer
         Public Colum As Integer
-        Public Column As Integer
         Public Columns As Integer
         Public Connect_With_START_BUTTON As Integer
         Public ControlCount As Integer
         Public ControlKind As Integer
-        Public ControlType As Integer
         Public Count As Integer
         Public CurrentState As Integer
         Public Cw As Integer
@@ -149,7 +147,6 @@ Partial Module ReportTypes
         Public Kind As Integer
         Public KindCount As Integer
         Public Kinds() As Integer
-        Public Left As Integer
         Public ListCount As Integer
         Public ListIndex As Integer
         Public Locked As Integer
@@ -169,7 +166,6 @@ Partial Module ReportTypes
         Public Param2 As Integer
         Public Param3 As Integer
         Public Param4 As Integer
-        Public ParentCopy As String
         Public ParentField As Integer
         Public PlotIndex As Integer
         Public PlotSubType As Integer
@@ -206,10 +202,7 @@ Partial Module ReportTypes
         Public StatusColor As Integer
         Public Stored As Integer
         Public SubType As Integer
-        Public TabNumber As Integer
         Public TabOrder As Integer
-        Public Top As Integer
-        Public TopOffset As Integer
         Public Type As Integer
         Public TypeCode As Integer
         Public ValueCount As Integer
@@ -220,7 +213,6 @@ Partial Module ReportTypes
         Public VarIndex As Integer
         Public VarTop As Integer
         Public Visible As Integer
-        Public Width As Integer
         Public YLocation As Integer
         Public YVars As Integer
 
@@ -510,6 +502,48 @@ Partial Module ReportTypes
         Public ReadOnly Property PlotShowNoIntercept As Integer
             Get
                 Return ShowNoInt
+            End Get
+        End Property
+        ' The panel builds its controls from the fields the layout line sets (ButtonMetrics.DispatchRecord):
+        ' the type, the tab, the top, the left edge and label width, the height, the width and the caption.
+        Public ReadOnly Property ControlType As Integer
+            Get
+                Return TypeCode
+            End Get
+        End Property
+        Public ReadOnly Property TabNumber As Integer
+            Get
+                Return Rows
+            End Get
+        End Property
+        Public ReadOnly Property Column As Integer
+            Get
+                Return Columns
+            End Get
+        End Property
+        Public ReadOnly Property Top As Integer
+            Get
+                Return MinValue
+            End Get
+        End Property
+        Public ReadOnly Property TopOffset As Integer
+            Get
+                Return MaxValue
+            End Get
+        End Property
+        Public ReadOnly Property Left As Integer
+            Get
+                Return Decimals
+            End Get
+        End Property
+        Public ReadOnly Property Width As Integer
+            Get
+                Return PosX
+            End Get
+        End Property
+        Public ReadOnly Property ParentCopy As String
+            Get
+                Return Caption
             End Get
         End Property
     End Structure
