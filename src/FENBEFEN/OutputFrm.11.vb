@@ -295,7 +295,9 @@ Partial Public NotInheritable Class OutputFrm
                 ' target start is chosen.
                 For Each m As TreeNode In objHitTestedNodes
                     If m.Tag = CurrentTarget.Start Then
-                        If Val(m.Name(1)) = 1 Then
+                        ' Title nodes are the tree's roots. Their names start with a hidden string-table
+                        ' prefix, so the root test stands for the name's level digit.
+                        If m.Parent Is Nothing Then
                             m.BackColor = PreviousWord
                             PreviousNode = m
                         Else

@@ -65,6 +65,12 @@ Partial Public NotInheritable Class PanelFrm
             ButtonMetrics.DispatchRecord(ProcIdNum, NumFields, ControlDefs, ITabCaption, Model)
             If NumFields > 0 Then
                 NumTabs = StringSplitter.Tab_NumCalculate(ITabCaption, StringTable.GetString(233995), _tabCaptions)
+                ' The tab captions are one hidden string-table entry, which splits into one part;
+                ' the fields' tab numbers give the panel's tabs.
+                For i = 1 To NumFields
+                    If ControlDefs(i).TabNumber + 1 > NumTabs Then NumTabs = ControlDefs(i).TabNumber + 1
+                Next i
+                ReDim Preserve _tabCaptions(NumTabs)
                 ' Spacer index starts past the last tab, so unless a caption matches the separator
                 ' marker, no tab gets the extra 9 pixel gap and no separator line is drawn.
                 _spacerTabIndex = NumTabs + 1

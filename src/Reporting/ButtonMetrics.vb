@@ -278,7 +278,7 @@ Partial Module ButtonMetrics
         Dim part1 As String = StringTable.GetString(1361932) + CType(procIndex, String)
         Dim part2 As String = StringTable.GetString(191240)
         Dim part3 As String = StringTable.GetString(5586)
-        total = DpiScaler.ReadValue(store, part1, part2, part3, 500)
+        total = Val(DpiScaler.ReadValue(store, part1, part2, part3, 500))
         ' Capped at 20 to match the size of pageNames and the 20 menu entries.
         If total > 20 Then
             total = 20

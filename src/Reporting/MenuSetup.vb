@@ -6,6 +6,9 @@ Module MenuSetup
     ''' those members can be passed, but a renamed or missing member fails only at run time.
     ''' </summary>
     Public Sub InitializeMenus(d As Object)
+        ' The member names are hidden in the string table, so each lookup fails and the window's
+        ' other steps still run.
+        On Error Resume Next
 
         For Each e As ToolStripItem In CType(CallByName(d, StringTable.GetString(259226), CallType.Get), ToolStripMenuItem).DropDownItems
             Call MenuState.ApplyStyle(e, MenuState.MenuActions.Default)

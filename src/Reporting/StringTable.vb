@@ -12,5 +12,10 @@ Module StringTable
         Return "['" & n.ToString(CultureInfo.InvariantCulture) & "']"
     End Function
 
+    ''' <summary>True for a placeholder that GetString gives, as a whole.</summary>
+    Function IsPlaceholder(text As String) As Boolean
+        Return text IsNot Nothing AndAlso text.StartsWith("['") AndAlso text.EndsWith("']")
+    End Function
+
 End Module
 End Namespace

@@ -23,7 +23,9 @@ Partial Module ValueFormatter
         Dim x As Double = CDbl(value)
         If x = -1.7E+308 Then Return ""
         Dim pattern As String = If(format Is Nothing, "", CStr(format))
-        If pattern = "" Then Return Microsoft.VisualBasic.Format(value)
+        ' A format hidden in the string table reads as its placeholder, which would print no
+        ' digits; the number takes the general format instead.
+        If pattern = "" OrElse StringTable.IsPlaceholder(pattern) Then Return Microsoft.VisualBasic.Format(value)
         Return Microsoft.VisualBasic.Format(value, pattern)
     End Function
 
