@@ -908,14 +908,37 @@ Partial Module ReportTypes
     ''' ReportSettings.TextColors.
     ''' </summary>
     Public Structure TextBuffer
-        Public Bold As Integer
-        Public BoldFlag As Integer
-        Public Caption As String
         Public Mode As Integer
         Public Offset As Integer
         Public Text As String
-        Public TextColor As Integer
-        Public Variable_Caption As String
+
+        ' The panel reads the caption, the bold flag (-1) and the colour index that
+        ' SeriesBuilder.ParseHeaderInfo sets as Text, Mode and Offset.
+        Public ReadOnly Property Caption As String
+            Get
+                Return Text
+            End Get
+        End Property
+        Public ReadOnly Property Variable_Caption As String
+            Get
+                Return Text
+            End Get
+        End Property
+        Public ReadOnly Property Bold As Integer
+            Get
+                Return Mode
+            End Get
+        End Property
+        Public ReadOnly Property BoldFlag As Integer
+            Get
+                Return Mode
+            End Get
+        End Property
+        Public ReadOnly Property TextColor As Integer
+            Get
+                Return Offset
+            End Get
+        End Property
     End Structure
 
     ''' <summary>
