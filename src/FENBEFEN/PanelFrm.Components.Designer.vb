@@ -7200,7 +7200,6 @@ Partial Public NotInheritable Class PanelFrm
         Me.MainSplitter.Name = "MainSplitter"
         Me.MainSplitter.Panel1.Controls.Add(Me.SplitContainerA)
         Me.MainSplitter.Panel2.Controls.Add(Me.MainPanel2)
-        Me.MainSplitter.Panel2.Controls.Add(Me.HeaderPanel)
         '
         'RecentButton
         '
@@ -7224,6 +7223,11 @@ Partial Public NotInheritable Class PanelFrm
         '
         Me.SplitContainerA.Dock = System.Windows.Forms.DockStyle.Fill
         Me.SplitContainerA.Name = "SplitContainerA"
+        Me.SplitContainerA.Orientation = System.Windows.Forms.Orientation.Horizontal
+        Me.SplitContainerA.Panel1.Controls.Add(Me.HeaderPanel)
+        Me.SplitContainerA.Panel2.Controls.Add(Me.RichTextBox_Notes)
+        Me.RichTextBox_Notes.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.RichTextBox_Notes.Name = "RichTextBox_Notes"
         '
         'ApplyButton
         '
@@ -7371,8 +7375,8 @@ Partial Public NotInheritable Class PanelFrm
         '
         'CurvedPanelBottom
         '
-        Me.CurvedPanelBottom.Location = New System.Drawing.Point(2602, 2)
-        Me.CurvedPanelBottom.Size = New System.Drawing.Size(100, 28)
+        Me.CurvedPanelBottom.Location = New System.Drawing.Point(4, 40)
+        Me.CurvedPanelBottom.Size = New System.Drawing.Size(200, 28)
         Me.CurvedPanelBottom.Name = "CurvedPanelBottom"
         '
         'CurvedPanelLeft
@@ -7419,13 +7423,13 @@ Partial Public NotInheritable Class PanelFrm
         '
         'GreenButton
         '
-        Me.GreenButton.Location = New System.Drawing.Point(3504, 2)
+        Me.GreenButton.Location = New System.Drawing.Point(4, 4)
         Me.GreenButton.Size = New System.Drawing.Size(90, 28)
         Me.GreenButton.Name = "GreenButton"
         '
         'HeaderPanel
         '
-        Me.HeaderPanel.Dock = System.Windows.Forms.DockStyle.Top
+        Me.HeaderPanel.Dock = System.Windows.Forms.DockStyle.Fill
         Me.HeaderPanel.Name = "HeaderPanel"
         '
         'HelpButton
@@ -7436,8 +7440,7 @@ Partial Public NotInheritable Class PanelFrm
         '
         'HostPanel
         '
-        Me.HostPanel.Location = New System.Drawing.Point(3692, 2)
-        Me.HostPanel.Size = New System.Drawing.Size(100, 28)
+        Me.HostPanel.Dock = System.Windows.Forms.DockStyle.Fill
         Me.HostPanel.Name = "HostPanel"
         '
         'MainPanel2
@@ -7595,7 +7598,7 @@ Partial Public NotInheritable Class PanelFrm
         Me.HeaderPanel.Controls.Add(Me.FooterPanel3)
         Me.HeaderPanel.Controls.Add(Me.GreenButton)
         Me.HeaderPanel.Controls.Add(Me.HelpButton)
-        Me.HeaderPanel.Controls.Add(Me.HostPanel)
+        Me.MainPanel2.Controls.Add(Me.HostPanel)
         Me.HeaderPanel.Controls.Add(Me.NavButton)
         Me.HeaderPanel.Controls.Add(Me.OpenButton)
         Me.HeaderPanel.Controls.Add(Me.PanelA)
