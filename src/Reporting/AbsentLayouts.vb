@@ -31,9 +31,13 @@ Namespace Reporting
         End Sub
     End Module
 
-    ''' <summary>Layouts 72, 74, 75, 76, 78, 79.</summary>
+    ''' <summary>Layouts 72, 74, 75, 76, 78, 79, and 110 (which LayoutTables hands on).</summary>
     Module GroupRecordParser
         Public Sub Parse(ByRef recordType As Integer, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
+            Throw New NotImplementedException("layout " & recordType & " (GroupRecordParser) is not in this build")
+        End Sub
+
+        Public Sub FillLayout(ByRef recordType As Integer, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
             Throw New NotImplementedException("layout " & recordType & " (GroupRecordParser) is not in this build")
         End Sub
     End Module
