@@ -4,16 +4,27 @@ Imports FarPoint.Win.Spread.CellType
 
 Namespace FarPoint.Win.Spread
 
-    ''' <summary>One cell of a sheet or header; reads and writes go straight to the store.</summary>
+    ''' <summary>
+    ''' One cell of a sheet or header, or a block of them (row to row2, column to column2); reads and
+    ''' writes go straight to the store, a block's reads to its first cell and its writes to each cell.
+    ''' </summary>
     Public NotInheritable Class Cell
         Private ReadOnly _store As CellStore
         Private ReadOnly _row As Integer
         Private ReadOnly _column As Integer
+        Private ReadOnly _row2 As Integer
+        Private ReadOnly _column2 As Integer
 
         Friend Sub New(ByVal store As CellStore, ByVal row As Integer, ByVal column As Integer)
+            Me.New(store, row, column, row, column)
+        End Sub
+
+        Friend Sub New(ByVal store As CellStore, ByVal row As Integer, ByVal column As Integer, ByVal row2 As Integer, ByVal column2 As Integer)
             _store = store
             _row = row
             _column = column
+            _row2 = row2
+            _column2 = column2
         End Sub
 
         Private Function Read(Of T)(ByVal pick As Func(Of CellData, T)) As T
@@ -22,8 +33,12 @@ Namespace FarPoint.Win.Spread
         End Function
 
         Private Sub Write(ByVal change As Action(Of CellData))
-            change(_store.GetCell(_row, _column))
-            _store.NotifyCell(_row, _column, False)
+            For r As Integer = _row To _row2
+                For c As Integer = _column To _column2
+                    change(_store.GetCell(r, c))
+                    _store.NotifyCell(r, c, False)
+                Next
+            Next
         End Sub
 
         Public Property Value As Object
@@ -328,6 +343,12 @@ Namespace FarPoint.Win.Spread
         Default Public ReadOnly Property Item(ByVal row As Integer, ByVal column As Integer) As Cell
             Get
                 Return New Cell(_store, row, column)
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(ByVal row As Integer, ByVal column As Integer, ByVal row2 As Integer, ByVal column2 As Integer) As Cell
+            Get
+                Return New Cell(_store, row, column, row2, column2)
             End Get
         End Property
 

@@ -516,6 +516,7 @@ Namespace FarPoint.Win.Spread
         End Sub
 
         Protected Overrides Sub InsertItem(ByVal index As Integer, ByVal item As SheetView)
+            item.Spread = _owner
             MyBase.InsertItem(index, item)
             _owner.OnSheetsChanged()
         End Sub

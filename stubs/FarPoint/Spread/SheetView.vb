@@ -36,6 +36,16 @@ Namespace FarPoint.Win.Spread
             Reset()
         End Sub
 
+        ''' <summary>The grid that shows the sheet (the one whose Sheets hold it).</summary>
+        Friend Spread As FpSpread
+
+        ''' <summary>The undo list of the grid that shows the sheet.</summary>
+        Public ReadOnly Property UndoManager As UndoRedo.UndoManager
+            Get
+                Return Spread.UndoManager
+            End Get
+        End Property
+
         ''' <summary>Empties the sheet and puts every setting back to its default.</summary>
         Public Sub Reset()
             Store = New CellStore(Me)
