@@ -51,9 +51,35 @@ Partial Public Class GridForm
         End Get
     End Property
 
+    ''' <summary>
+    ''' Where the value-label text of a variable takes its labels from: a list (name gets the
+    ''' list's name), a file (its name) or the text itself (name gets the text), as the import
+    ''' writes them.
+    ''' </summary>
+    Friend Function ResolveValueLabel(ByVal text As String, ByRef name As String) As ImportModels.ValueLabelSource
+        Dim body As String = Trim(text)
+        If body.EndsWith(StringTable.GetString(36888)) Then body = Strings.Left(body, Len(body) - Len(StringTable.GetString(36888)))
+        If body.StartsWith(StringTable.GetString(427778)) Then
+            name = Mid(body, Len(StringTable.GetString(427778)) + 1)
+            Return ImportModels.ValueLabelSource.List
+        ElseIf body.StartsWith(StringTable.GetString(476995)) Then
+            name = Mid(body, Len(StringTable.GetString(476995)) + 1)
+            Return ImportModels.ValueLabelSource.File
+        End If
+        name = Trim(text)
+        Return ImportModels.ValueLabelSource.Inline
+    End Function
+
     ''' <summary>Shows the filter state above the sheet again.</summary>
     Friend Sub DisplayStatus()
         FilterEngine.UpdateFilterButton()
+    End Sub
+
+    ''' <summary>Notes that the sheet holds transformed variables and how they are recalculated.</summary>
+    Friend Sub MarkTransforms(ByVal autoRecalc As Boolean, ByVal silentRecalc As Boolean)
+        SheetInfo.HasTransforms = True
+        SheetInfo.AutoRecalc = autoRecalc
+        SheetInfo.SilentRecalc = silentRecalc
     End Sub
 
     Friend Sub SetFilterIsSet(ByVal isSet As Boolean)
@@ -195,20 +221,21 @@ Partial Public Class GridForm
         End Using
     End Sub
 
-    ''' <summary>Reads a delimited text file (comma separated for .csv) through the import dialog.</summary>
+    ''' <summary>Reads a delimited text file (comma separated for .csv) or an Excel workbook through the import dialog.</summary>
     Private Sub OnImportClick(ByVal sender As Object, ByVal e As EventArgs) Handles Menu_File_Import.Click
-        Using dialog As New OpenFileDialog With {.Filter = "Text files (*.csv;*.txt)|*.csv;*.txt|All files (*.*)|*.*"}
+        Using dialog As New OpenFileDialog With {.Filter = "Text files (*.csv;*.txt)|*.csv;*.txt|Excel workbooks (*.xls;*.xlsx)|*.xls;*.xlsx|All files (*.*)|*.*"}
             If dialog.ShowDialog(Me) <> DialogResult.OK Then Return
             Dim source As New Variables.FileInfoType
             ReDim source.Name(6)
             source.Name(0) = dialog.FileName
             source.Name(3) = IO.Path.GetFileName(dialog.FileName)
             source.Name(6) = source.Name(3)
-            If IO.Path.GetExtension(dialog.FileName).ToLowerInvariant() = ".csv" Then
-                source.Type = DataTypes._FileList.ASCII_CSV
-            Else
-                source.Type = DataTypes._FileList.ASCII_Delimited
-            End If
+            Select Case IO.Path.GetExtension(dialog.FileName).ToLowerInvariant()
+                Case ".csv" : source.Type = DataTypes._FileList.ASCII_CSV
+                Case ".xls" : source.Type = DataTypes._FileList.Excel_XLS : source.HasSheets = True
+                Case ".xlsx" : source.Type = DataTypes._FileList.Excel_XLSX : source.HasSheets = True
+                Case Else : source.Type = DataTypes._FileList.ASCII_Delimited
+            End Select
             Using importer As New ImportForm(source)
                 If Not importer.HasError Then importer.ShowDialog(Me)
             End Using

@@ -625,17 +625,6 @@ Partial Module CategoryModels
     End Structure
 
     <Serializable()> Structure ReportOptions
-        Dim a1_1s As Integer
-        Dim a1_1t As Integer
-        Dim a1_2s As Integer
-        Dim a1_2t As Integer
-        Dim a1_cs As Integer
-        Dim a1_rs As Integer
-        Dim a1_rt As Integer
-        Dim a2_1s As Integer
-        Dim a2_1t As Integer
-        Dim a2_2s As Integer
-        Dim a2_2t As Integer
         Dim AccrossClrs As Double
         Dim Adj As Double
         Dim aij As Double
@@ -643,24 +632,7 @@ Partial Module CategoryModels
         Dim Alpha As Double
         Dim AlphaLabel As String
         Dim AlphaText As String
-        Dim AlphaWarning As Integer
         Dim AvsBGraphClrs As Double
-        Dim BaseValue1 As Integer
-        Dim BaseValue10 As Integer
-        Dim BaseValue11 As Integer
-        Dim BaseValue12 As Integer
-        Dim BaseValue13 As Integer
-        Dim BaseValue14 As Integer
-        Dim BaseValue15 As Integer
-        Dim BaseValue16 As Integer
-        Dim BaseValue2 As Integer
-        Dim BaseValue3 As Integer
-        Dim BaseValue4 As Integer
-        Dim BaseValue5 As Integer
-        Dim BaseValue6 As Integer
-        Dim BaseValue7 As Integer
-        Dim BaseValue8 As Integer
-        Dim BaseValue9 As Integer
         Dim bij As Double
         Dim bndns As Double
         Dim BoxGraphClrs As Double
@@ -672,7 +644,6 @@ Partial Module CategoryModels
         Dim c23782498bba95cec0c8d5e38b5318831 As Integer
         Dim c2cc7103d59b7f98b50c889bb99eb3998 As Integer
         Dim c324b5a93a2823916d1fb6ead8e773191 As Integer
-        Dim c3f6f3f3a06c141041dcca45a14c35ada() As Integer
         Dim c40264372bdfef5e36352a1746a609764 As Integer
         Dim c40ad80a7ba67d7e4a881062ac5852001 As Integer
         Dim c4769fc3994d145c5477fba2c19b6af88 As Integer
@@ -690,7 +661,6 @@ Partial Module CategoryModels
         Dim c983c09b2583b5230b9ec292650216dab As Integer
         Dim c988721a433dd1cc3b31e9b1db7d2c80d As Integer
         Dim c9d5242e1692986981eb826091e722908 As Integer
-        Dim ca012227bf09ff04f1fe323a28e304ac8 As Integer
         Dim cab7f978d03458bc2d5bd8810980214b6 As Integer
         Dim CaClrs As Double
         Dim cb18cf0e64792c575ee9df6295df581d7 As Integer
@@ -941,7 +911,6 @@ Partial Module CategoryModels
         Dim Counts As CountPairType
         Dim CovariatesName As String
         Dim CriticalValue As Double
-        Dim CumulativeLines As Integer
         Dim Denominator1 As Integer
         Dim Denominator2 As Integer
         Dim Design As DesignInputType
@@ -1022,8 +991,6 @@ Partial Module CategoryModels
         Dim fltNotInProfStudy1 As Integer
         Dim fltNotInProfStudy2 As Integer
         Dim fltTotalCases As Integer
-        Dim FooterMode As Integer
-        Dim FooterValue As String
         Dim FreqVarLabel As String
         Dim FromtoClrs As Double
         Dim GrandTotal As Integer
@@ -1063,16 +1030,13 @@ Partial Module CategoryModels
         Dim H22NN11 As TailProbabilityType
         Dim H2NN11 As TailProbabilityType
         Dim HasFreqVar As Integer
-        Dim HasTitles As Integer
         Dim HighDiffCIClrs As Double
         Dim Hypotheses() As Double
         Dim HypothesisLabel As String
         Dim IAdj As Integer
-        Dim InputDelta As Integer
         Dim InputRecord As SectionVariable.P2TableType
         Dim IntRateDiff As IntervalOptionType
         Dim Iterations As Integer
-        Dim Kappa As Double
         Dim Label1 As String
         Dim Label2 As String
         Dim Label3 As String
@@ -1104,33 +1068,6 @@ Partial Module CategoryModels
         Dim MedDiff As ConfidenceLimits.ConLimType
         Dim MedSRankedDiff As ConfidenceLimits.ConLimType
         Dim mi As Double
-        Dim Mode0Setting167 As Integer
-        Dim Mode0Setting168 As Integer
-        Dim Mode0Setting169 As Integer
-        Dim Mode0Setting170 As Integer
-        Dim Mode0Setting171 As Integer
-        Dim Mode0Setting172 As Integer
-        Dim Mode0Setting174 As Integer
-        Dim Mode0Setting175 As Integer
-        Dim Mode0Setting176 As Integer
-        Dim Mode0Setting177 As Integer
-        Dim Mode0Setting178 As Integer
-        Dim Mode1Setting167 As Integer
-        Dim Mode1Setting168 As Integer
-        Dim Mode1Setting171 As Integer
-        Dim Mode1Setting174 As Integer
-        Dim Mode1Setting178 As Integer
-        Dim Mode1Setting184 As Integer
-        Dim Mode2Setting167 As Integer
-        Dim Mode2Setting168 As Integer
-        Dim Mode2Setting171 As Integer
-        Dim Mode2Setting174 As Integer
-        Dim Mode2Setting178 As Integer
-        Dim Mode2Setting184 As Integer
-        Dim n1_1s As Integer
-        Dim n1_1t As Integer
-        Dim n1_2s As Integer
-        Dim n1_2t As Integer
         Dim njub As Double
         Dim njubtext As String
         Dim njump As Integer
@@ -1143,7 +1080,7 @@ Partial Module CategoryModels
         Dim OddsLimitA As ConfidenceLimits.ConLimType
         Dim OddsLimitB As ConfidenceLimits.ConLimType
         Dim OddsMargin As Double
-        Dim OddsRatio As Double
+        Dim OddsRatio As IntervalOptionType
         Dim OddsTest1 As Double
         Dim OddsTest2 As Double
         Dim OnetoTwoClrs As Double
@@ -1172,44 +1109,7 @@ Partial Module CategoryModels
         Dim PooledProportion As Double
         Dim PopulationVarName As String
         Dim PowerLabel As String
-        Dim PrimaryEnabled As Integer
-        Dim PrimaryFirstAlternate1 As Integer
-        Dim PrimaryFirstAlternate2 As Integer
-        Dim PrimaryFirstAlternate3 As Integer
-        Dim PrimaryFirstAlternate4 As Integer
-        Dim PrimaryFirstAlternate5 As Integer
-        Dim PrimaryFirstAlternate6 As Integer
-        Dim PrimaryFirstDefault1 As Integer
-        Dim PrimaryFirstDefault2 As Integer
-        Dim PrimaryFirstDefault3 As Integer
-        Dim PrimaryFirstDefault4 As Integer
-        Dim PrimaryFirstDefault5 As Integer
-        Dim PrimaryFirstDefault6 As Integer
-        Dim PrimaryOption1 As Integer
-        Dim PrimaryOption2 As Integer
-        Dim PrimaryOption3 As Integer
-        Dim PrimaryOption4 As Integer
-        Dim PrimarySecondAlternate1 As Integer
-        Dim PrimarySecondAlternate2 As Integer
-        Dim PrimarySecondAlternate3 As Integer
-        Dim PrimarySecondAlternate4 As Integer
-        Dim PrimarySecondAlternate5 As Integer
-        Dim PrimarySecondAlternate6 As Integer
-        Dim PrimarySecondDefault1 As Integer
-        Dim PrimarySecondDefault2 As Integer
-        Dim PrimarySecondDefault3 As Integer
-        Dim PrimarySecondDefault4 As Integer
-        Dim PrimarySecondDefault5 As Integer
-        Dim PrimarySecondDefault6 As Integer
         Dim PrimaryStage As SectionVariable.P2ScoreType
-        Dim PrimaryThirdAlternate1 As Integer
-        Dim PrimaryThirdAlternate2 As Integer
-        Dim PrimaryThirdAlternate3 As Integer
-        Dim PrimaryThirdAlternate4 As Integer
-        Dim PrimaryThirdDefault1 As Integer
-        Dim PrimaryThirdDefault2 As Integer
-        Dim PrimaryThirdDefault3 As Integer
-        Dim PrimaryThirdDefault4 As Integer
         Dim ProbFormat As String
         Dim Prop2CriticalValue As Double
         Dim PropCriticalValue As Double
@@ -1219,7 +1119,6 @@ Partial Module CategoryModels
         Dim ProportionCount1 As Double
         Dim ProportionCount2 As Double
         Dim ProportionFormat As String
-        Dim Psi As Integer
         Dim Q As Double
         Dim QuaternaryStage As SectionVariable.P2ScoreType
         Dim RankDiff As IntervalOptionType
@@ -1240,7 +1139,6 @@ Partial Module CategoryModels
         Dim RatioTest2 As Double
         Dim RatioTest3 As Double
         Dim RatioUpperBound As Double
-        Dim reperr As Integer
         Dim Report1 As Integer
         Dim Report10 As Integer
         Dim Report100 As Integer
@@ -1452,53 +1350,10 @@ Partial Module CategoryModels
         Dim sampleSx1 As Double
         Dim sampleSx2 As Double
         Dim ScaleDiffCI As Double
-        Dim SecondaryFirstAlternate1 As Integer
-        Dim SecondaryFirstAlternate2 As Integer
-        Dim SecondaryFirstAlternate3 As Integer
-        Dim SecondaryFirstAlternate4 As Integer
-        Dim SecondaryFirstAlternate5 As Integer
-        Dim SecondaryFirstAlternate6 As Integer
-        Dim SecondaryFirstDefault1 As Integer
-        Dim SecondaryFirstDefault2 As Integer
-        Dim SecondaryFirstDefault3 As Integer
-        Dim SecondaryFirstDefault4 As Integer
-        Dim SecondaryFirstDefault5 As Integer
-        Dim SecondaryFirstDefault6 As Integer
-        Dim SecondaryOption1 As Integer
-        Dim SecondaryOption2 As Integer
-        Dim SecondaryOption3 As Integer
-        Dim SecondaryOption4 As Integer
-        Dim SecondarySecondAlternate1 As Integer
-        Dim SecondarySecondAlternate2 As Integer
-        Dim SecondarySecondAlternate3 As Integer
-        Dim SecondarySecondAlternate4 As Integer
-        Dim SecondarySecondAlternate5 As Integer
-        Dim SecondarySecondAlternate6 As Integer
-        Dim SecondarySecondDefault1 As Integer
-        Dim SecondarySecondDefault2 As Integer
-        Dim SecondarySecondDefault3 As Integer
-        Dim SecondarySecondDefault4 As Integer
-        Dim SecondarySecondDefault5 As Integer
-        Dim SecondarySecondDefault6 As Integer
         Dim SecondaryStage As SectionVariable.P2ScoreType
-        Dim SecondaryThirdAlternate1 As Integer
-        Dim SecondaryThirdAlternate2 As Integer
-        Dim SecondaryThirdAlternate3 As Integer
-        Dim SecondaryThirdAlternate4 As Integer
-        Dim SecondaryThirdDefault1 As Integer
-        Dim SecondaryThirdDefault2 As Integer
-        Dim SecondaryThirdDefault3 As Integer
-        Dim SecondaryThirdDefault4 As Integer
-        Dim SecondaryTotal As Integer
         Dim SecondHeaderPrinted As Integer
         Dim SecondHigh As String
         Dim SecondLow As String
-        Dim SecondMode0Setting256 As Integer
-        Dim SecondMode0Setting257 As Integer
-        Dim SecondMode1Setting256 As Integer
-        Dim SecondMode1Setting257 As Integer
-        Dim SecondMode2Setting256 As Integer
-        Dim SecondMode2Setting257 As Integer
         Dim SecondStat As Double
         Dim Section1 As Integer
         Dim Section10 As Integer
@@ -1570,35 +1425,6 @@ Partial Module CategoryModels
         Dim Section93 As Integer
         Dim Section94 As Integer
         Dim SectionFlag As Integer
-        Dim Setting153 As Integer
-        Dim Setting154 As Integer
-        Dim Setting155 As Integer
-        Dim Setting156 As Integer
-        Dim Setting157 As Integer
-        Dim Setting158 As Integer
-        Dim Setting159 As Integer
-        Dim Setting160 As Integer
-        Dim Setting21 As Integer
-        Dim Setting22 As Integer
-        Dim Setting230 As Integer
-        Dim Setting231 As Integer
-        Dim Setting232 As Integer
-        Dim Setting233 As Integer
-        Dim Setting234 As Integer
-        Dim Setting235 As Integer
-        Dim Setting236 As Integer
-        Dim Setting237 As Integer
-        Dim Setting238 As Integer
-        Dim Setting243 As Integer
-        Dim Setting244 As Integer
-        Dim Setting245 As Integer
-        Dim Setting246 As Integer
-        Dim Setting247 As Integer
-        Dim Setting248 As Integer
-        Dim Setting249 As Integer
-        Dim Setting250 As Integer
-        Dim Setting251 As Integer
-        Dim Setting420 As Integer
         Dim Settings As ConfidenceSettingsType
         Dim ShowAdjusted As Integer
         Dim ShowApproxTests As Double
@@ -1713,11 +1539,6 @@ Partial Module CategoryModels
         Dim sumadded As Integer
         Dim SumFlag As Integer
         Dim Summary As SampleSummaryType
-        Dim Summary1 As Integer
-        Dim Summary2 As Integer
-        Dim Summary3 As Integer
-        Dim Summary4 As Integer
-        Dim SummaryTotal As Integer
         Dim sw_tab As Integer
         Dim T1 As Double
         Dim T2 As Double
@@ -1730,23 +1551,9 @@ Partial Module CategoryModels
         Dim TempRowVarName As String
         Dim TertiaryStage As SectionVariable.P2ScoreType
         Dim Test As AlphaSettingType
-        Dim TestResults() As Double
         Dim Tests() As TestStatisticType
         Dim ThirdHeaderPrinted As Integer
-        Dim ThirdMode0Setting261 As Integer
-        Dim ThirdMode0Setting262 As Integer
-        Dim ThirdMode0Setting263 As Integer
-        Dim ThirdMode1Setting261 As Integer
-        Dim ThirdMode1Setting262 As Integer
-        Dim ThirdMode1Setting263 As Integer
-        Dim ThirdMode2Setting261 As Integer
-        Dim ThirdMode2Setting262 As Integer
-        Dim ThirdMode2Setting263 As Integer
         Dim Title As String
-        Dim Title1 As Integer
-        Dim Title2 As Integer
-        Dim Title3 As Integer
-        Dim Title4 As Integer
         Dim TitleText As String
         Dim Total As Double
         Dim txtMVar As String
@@ -1785,13 +1592,39 @@ Partial Module CategoryModels
         Dim vSampleMean2 As Integer
         Dim vSampleProp1 As Double
         Dim vSampleProp2 As Double
-        Dim vSamplesize As String
+        Dim vSamplesize As Double
         Dim XValStr As String
         Dim XValue As Integer
         Dim YValBStr As String
         Dim YValue As Integer
         Dim Z2 As Double
         Dim Z2C As Double
+
+        ' The hypothesis rows FillPanelResults fills (and the panel sizes by PageLimit) are the
+        ' test rows the report reads.
+        Property c3f6f3f3a06c141041dcca45a14c35ada As TestStatisticType()
+            Get
+                Return Tests
+            End Get
+            Set(value As TestStatisticType())
+                Tests = value
+            End Set
+        End Property
+
+        Property TestResults As TestStatisticType()
+            Get
+                Return Tests
+            End Get
+            Set(value As TestStatisticType())
+                Tests = value
+            End Set
+        End Property
+
+        ReadOnly Property ca012227bf09ff04f1fe323a28e304ac8 As Integer
+            Get
+                Return PageLimit
+            End Get
+        End Property
     End Structure
 
     <Serializable()> Structure SampleCell
@@ -1943,13 +1776,20 @@ Partial Module CategoryModels
         End Function
     End Structure
 
+    ''' <summary>
+    ''' A test of a report: its level Alpha, statistic Ts and probability Prob (-1.7E+308 when not
+    ''' computed), the estimate Value, and for a two one-sided tests procedure the two tests
+    ''' (TS1, Prob1 and TS2, Prob2).
+    ''' </summary>
     <Serializable()> Structure TestStatisticType
-        Dim Prob As Integer
-        Dim Prob1 As Integer
-        Dim Prob2 As Integer
+        Dim Alpha As Double
+        Dim Prob As Double
+        Dim Prob1 As Double
+        Dim Prob2 As Double
         Dim Ts As Double
         Dim TS1 As Double
         Dim TS2 As Double
+        Dim Value As Double
     End Structure
 
     <Serializable()> Structure VariableNameType

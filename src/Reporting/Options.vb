@@ -11,7 +11,6 @@ Partial Friend NotInheritable Class Options
     ''' </summary>
     <Serializable()> Public Structure MarginSet
         Dim AuxiliaryValue As Double
-        Dim Calculate() As Double
         Dim Estimate As Double
         Dim FootnoteValue As Double
         Dim LowerLimit As Double
@@ -45,6 +44,15 @@ Partial Friend NotInheritable Class Options
         Dim Total As Double
         Dim UpperLimit As Double
     End Structure
+
+    ''' <summary>
+    ''' Which of the three statistics of a square break table a MarginSet computes.
+    ''' </summary>
+    Public Enum TestType
+        Primary = 1
+        Secondary = 2
+        Tertiary = 3
+    End Enum
 
 End Class
 End Namespace

@@ -250,6 +250,8 @@ Partial Module ScatterPlots
         Dim Color2 As Integer
         Dim GradientType As Integer
         Dim IsColorBar As Boolean
+        ''' <summary>Every color of a gradient of more than two colors or of a color bar.</summary>
+        Dim Colors() As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
             Dim cloned As FillStructure = Me
@@ -278,6 +280,23 @@ Partial Module ScatterPlots
             Color2 = argb2
             CenterFlag = centered
             IsColorBar = False
+        End Sub
+
+        Friend Sub Initialize(ByVal solid As System.Drawing.Color)
+            Initialize(solid.ToArgb())
+        End Sub
+
+        ''' <summary>A linear gradient through two or more colors, the first and last in Color and Color2.</summary>
+        Friend Sub Initialize(ByVal argb As Integer, ByVal argb2 As Integer, ByVal ParamArray moreArgb() As Integer)
+            Initialize(0, 0.0F, 50.0F, 50.0F, argb, If(moreArgb.Length > 0, moreArgb(moreArgb.Length - 1), argb2))
+            Colors = {argb, argb2}.Concat(moreArgb).ToArray()
+        End Sub
+
+        ''' <summary>A color bar: bands of the given colors, in order, at the given angle.</summary>
+        Friend Sub Initialize(ByVal barAngle As Single, ByVal ParamArray bandArgb() As Integer)
+            Initialize(0, barAngle, 50.0F, 50.0F, bandArgb(0), bandArgb(bandArgb.Length - 1))
+            Colors = bandArgb
+            IsColorBar = True
         End Sub
     End Structure
 
@@ -798,13 +817,23 @@ Partial Module ScatterPlots
         Dim NumGroups As Integer
     End Structure
 
-    ''' <summary>One point of a line plot: censor 1 marks a censored time drawn as a tick.</summary>
+    ''' <summary>
+    ''' One point of a line plot: censor 1 marks a censored time drawn as a tick. A control chart
+    ''' point marks Y, Lower or Upper with its flag, names the run rule it breaks (Runs), and has
+    ''' its X axis label and a label of its own.
+    ''' </summary>
     <Serializable()> Structure LinePlotPointType
         Dim X As Double
         Dim Y As Double
         Dim Lower As Double
         Dim Upper As Double
         Dim Censor As Integer
+        Dim Flag As Boolean
+        Dim LowerFlag As Boolean
+        Dim UpperFlag As Boolean
+        Dim Runs As Integer
+        Dim Label As String
+        Dim PointLabel As String
     End Structure
 
     <Serializable()> Structure LineStructure : Implements ICloneable
@@ -1363,8 +1392,8 @@ Partial Module ScatterPlots
 
         ''' <summary>
         ''' Starting values for a rose plot: four axes, the legend, titles, plot data and layout reset,
-        ''' and the circles, lines and labels of the rose drawn once in black. InString is the saved
-        ''' form setting; its values are read by LoadParms.
+        ''' and the circles, lines and labels of the rose drawn once in black; then InString, the
+        ''' settings the rose plot window edits, read over them as Serialize writes them.
         ''' </summary>
         Friend Sub Initialize(ByVal InString As String)
             ReDim Axis(3)
@@ -1409,6 +1438,7 @@ Partial Module ScatterPlots
             ShowMagnitudeLine = 1
             ReferenceCircleRadius = 1
             HistogramBasePercent = 0
+            If Len(InString) > 0 Then ReadSettings(InString)
         End Sub
 
         Friend Sub LoadParms(ByVal InString As String)
@@ -1486,7 +1516,7 @@ Partial Module ScatterPlots
         Dim Info As Double
         Dim Labels As LabelSubstitutesType
         Dim Look As Integer
-        Dim M As Double
+        Dim M As BootSettings.MRType
         Dim MetaFileName As String
         Dim N As Double
         Dim N1 As Double
@@ -1520,6 +1550,7 @@ Partial Module ScatterPlots
             If GS IsNot Nothing Then cloned.GS = CType(GS.Clone, Double())
             cloned.GSParms = CType(GSParms.Clone, Results.GSPlotParms)
             cloned.Labels = CType(Labels.Clone, LabelSubstitutesType)
+            cloned.M = CType(M.Clone, BootSettings.MRType)
             Return cloned
         End Function
     End Structure
