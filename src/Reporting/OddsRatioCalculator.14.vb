@@ -267,7 +267,7 @@ Partial Module OddsRatioCalculator
 
         ' Both test bounds below take their hypothesised value from Results.Difference, so this
         ' call has to come first.
-        IntervalHelpers.ComputeTableStatistics(d.Exact_Table.Counts)
+        IntervalHelpers.ComputeTableStatistics(d.Exact_Table)
 
         d.Exact_Table.Lower_Test.HypoValue = d.Exact_Table.Results.Difference
         d.Exact_Table.Upper_Test.HypoValue = d.Exact_Table.Results.Difference
