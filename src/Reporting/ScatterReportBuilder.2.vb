@@ -100,9 +100,9 @@ Namespace Reporting
             ' 411.
             Select Case ChartDataSource.CovType
                 Case 1, 2, 3, 4
-                    ChartDataSource.Tolerance = MathHelper.ReadDouble(ItemTypes(410).Values(0))
+                    ChartDataSource.CutValue = MathHelper.ReadDouble(ItemTypes(410).Values(0))
                 Case Else
-                    ChartDataSource.Tolerance = MathHelper.ReadDouble(ItemTypes(411).Values(0))
+                    ChartDataSource.CutValue = MathHelper.ReadDouble(ItemTypes(411).Values(0))
             End Select
 
             ChartDataSource.SearchPrintLevel = MathHelper.ReadDouble(ItemTypes(403).Values(0))

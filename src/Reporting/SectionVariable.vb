@@ -672,52 +672,27 @@ Partial Friend NotInheritable Class SectionVariable
     End Structure
 
     ''' <summary>
-    ''' Settings and results of a fit by parameter search. ReportBuilder25 and ScatterReportBuilder run
-    ''' the same search under different member names, so both spellings are here.
+    ''' Settings and results of the hybrid model's parameter search (ParameterOptimizer). ReportBuilder25
+    ''' and ScatterReportBuilder run the same search and name the same members differently, and each
+    ''' reads some results under names other than those it sets them under: the fields hold each value
+    ''' once, the properties below are its other names. StandardDeviation holds the smallest predicted
+    ''' value, which the reports warn about when it is not positive.
     ''' </summary>
     <Serializable()> Public Structure ReportData
-        Dim AlphaLDANum As Integer
-        Dim AlphaMapWork() As Integer
-        Dim Alphas() As FBBetaType
         Dim BetaCount As Integer
         Dim Betas() As FBBetaType
-        Dim Bound As String
-        Dim C_Strings() As String
-        Dim CAlphas() As FBBetaType
         Dim Convergence As Double
-        Dim CorrectionPrintLevel As Integer
-        Dim CovType As Integer
-        Dim CovTypeCode As String
         Dim CriterionLabel As String
         Dim CriterionShort As String
         Dim CriterionTitle As String
         Dim CriterionType As Integer
         Dim CutValue As Double
-        Dim DetailValue1 As Double
-        Dim DetailValue2 As Double
-        Dim DetailValue3 As Double
-        Dim DetailValue4 As Double
-        Dim DeviationValue As Double
-        Dim ErrorIndex As String
         Dim ErrorMessage As String
         Dim ErrorTol As Double
         Dim FactorCount As Integer
-        Dim FinalIndex As Integer
-        Dim FinalValue As Double
         Dim GroupList As String
         Dim GroupNames() As String
-        Dim InputUnit As String
-        Dim ItemType As String
-        Dim LabelText As String
-        Dim LastRowIndex As Integer
-        Dim LastValueIndex As Integer
         Dim LevelCount As Integer
-        Dim LimitValue As Double
-        Dim LoopPrintLevel As Integer
-        Dim LoopTolerance As Double
-        Dim LoopToleranceCoarse As Integer
-        Dim LoopToleranceDelta As Double
-        Dim LoopToleranceSlow As Double
         Dim LowerValue As Double
         Dim MaxCycles As Integer
         Dim MaxEvaluations As Integer
@@ -726,61 +701,466 @@ Partial Friend NotInheritable Class SectionVariable
         Dim MaxRestarts As Integer
         Dim MaxSteps As Integer
         Dim MinWidth As Double
-        Dim NumColsAlphas As Integer
-        Dim NumGroups As Integer
-        Dim NumModelAlphas As Integer
         Dim NumTries As Integer
         Dim PercentValue As Double
-        Dim PointCount As Integer
-        Dim PointNumbers() As Integer
-        Dim PositionUnitText As String
-        Dim ReferenceIndex As Integer
-        Dim RegName0 As String
-        Dim RelGroupEqVars As Integer
         Dim ReportMode As Integer
-        Dim ResponseName As String
         Dim RowCount As Integer
         Dim RowList() As Integer
-        Dim RuleCount As Integer
-        Dim RuleNames() As String
-        Dim ScaleValue As Double
-        Dim SearchNumTries As Double
-        Dim SearchPrintLevel As Integer
         Dim SearchWidth As Double
         Dim SectionMode As Integer
         Dim SelectedIndex As Integer
         Dim SelectedValue As Double
         Dim ShowDetail As Integer
-        Dim ShowRowTable As Integer
-        Dim SlowDampFactor As Double
-        Dim SlowDampLower As Double
-        Dim SlowDampUpper As Double
         Dim StandardDeviation As Double
-        Dim StepCount As Integer
-        Dim SumCount As Integer
         Dim TermCount As Integer
         Dim Terms() As FBBetaType
         Dim TimeMode As Integer
         Dim Tolerance As Double
-        Dim ToleranceScale As Double
-        Dim TransectCorrection As Double
         Dim TypeLabel0 As String
         Dim TypeLabel1 As String
         Dim TypeLabel2 As String
-        Dim UnitLabel As String
-        Dim UnitText As String
         Dim UpperValue As Double
         Dim ValueCount As Integer
-        Dim VariableCount As Integer
-        Dim VariableName As String
-        Dim VariableNames() As String
         Dim VarPerStep As String
         Dim VarToAdd As String
         Dim VarToMove As String
-        Dim VelocityCorrection As Double
-        Dim Weights() As Integer
-        Dim WeightType As String
         Dim WidthFactor As Double
+
+        ' The names ScatterReportBuilder sets.
+
+        Public Property AlphaLDANum As Integer
+            Get
+                Return BetaCount
+            End Get
+            Set(ByVal value As Integer)
+                BetaCount = value
+            End Set
+        End Property
+
+        Public Property AlphaMapWork As Integer()
+            Get
+                Return RowList
+            End Get
+            Set(ByVal value As Integer())
+                RowList = value
+            End Set
+        End Property
+
+        Public Property Alphas As FBBetaType()
+            Get
+                Return Betas
+            End Get
+            Set(ByVal value As FBBetaType())
+                Betas = value
+            End Set
+        End Property
+
+        Public Property Bound As String
+            Get
+                Return CriterionLabel
+            End Get
+            Set(ByVal value As String)
+                CriterionLabel = value
+            End Set
+        End Property
+
+        Public Property C_Strings As String()
+            Get
+                Return GroupNames
+            End Get
+            Set(ByVal value As String())
+                GroupNames = value
+            End Set
+        End Property
+
+        Public Property CAlphas As FBBetaType()
+            Get
+                Return Terms
+            End Get
+            Set(ByVal value As FBBetaType())
+                Terms = value
+            End Set
+        End Property
+
+        Public Property CorrectionPrintLevel As Integer
+            Get
+                Return MaxSteps
+            End Get
+            Set(ByVal value As Integer)
+                MaxSteps = value
+            End Set
+        End Property
+
+        Public Property CovType As Integer
+            Get
+                Return CriterionType
+            End Get
+            Set(ByVal value As Integer)
+                CriterionType = value
+            End Set
+        End Property
+
+        Public Property CovTypeCode As String
+            Get
+                Return CriterionShort
+            End Get
+            Set(ByVal value As String)
+                CriterionShort = value
+            End Set
+        End Property
+
+        Public Property FinalValue As Double
+            Get
+                Return SelectedValue
+            End Get
+            Set(ByVal value As Double)
+                SelectedValue = value
+            End Set
+        End Property
+
+        Public Property LoopPrintLevel As Integer
+            Get
+                Return MaxEvaluations
+            End Get
+            Set(ByVal value As Integer)
+                MaxEvaluations = value
+            End Set
+        End Property
+
+        Public Property LoopTolerance As Double
+            Get
+                Return LowerValue
+            End Get
+            Set(ByVal value As Double)
+                LowerValue = value
+            End Set
+        End Property
+
+        Public Property LoopToleranceCoarse As Integer
+            Get
+                Return MaxCycles
+            End Get
+            Set(ByVal value As Integer)
+                MaxCycles = value
+            End Set
+        End Property
+
+        Public Property LoopToleranceDelta As Double
+            Get
+                Return UpperValue
+            End Get
+            Set(ByVal value As Double)
+                UpperValue = value
+            End Set
+        End Property
+
+        Public Property LoopToleranceSlow As Double
+            Get
+                Return SearchWidth
+            End Get
+            Set(ByVal value As Double)
+                SearchWidth = value
+            End Set
+        End Property
+
+        Public Property NumColsAlphas As Integer
+            Get
+                Return RowCount
+            End Get
+            Set(ByVal value As Integer)
+                RowCount = value
+            End Set
+        End Property
+
+        Public Property NumGroups As Integer
+            Get
+                Return MaxGroup
+            End Get
+            Set(ByVal value As Integer)
+                MaxGroup = value
+            End Set
+        End Property
+
+        Public Property NumModelAlphas As Integer
+            Get
+                Return TermCount
+            End Get
+            Set(ByVal value As Integer)
+                TermCount = value
+            End Set
+        End Property
+
+        Public Property RegName0 As String
+            Get
+                Return GroupList
+            End Get
+            Set(ByVal value As String)
+                GroupList = value
+            End Set
+        End Property
+
+        Public Property RelGroupEqVars As Integer
+            Get
+                Return ShowDetail
+            End Get
+            Set(ByVal value As Integer)
+                ShowDetail = value
+            End Set
+        End Property
+
+        Public Property SearchNumTries As Double
+            Get
+                Return Convergence
+            End Get
+            Set(ByVal value As Double)
+                Convergence = value
+            End Set
+        End Property
+
+        Public Property SearchPrintLevel As Integer
+            Get
+                Return MaxRestarts
+            End Get
+            Set(ByVal value As Integer)
+                MaxRestarts = value
+            End Set
+        End Property
+
+        Public Property SlowDampFactor As Double
+            Get
+                Return WidthFactor
+            End Get
+            Set(ByVal value As Double)
+                WidthFactor = value
+            End Set
+        End Property
+
+        Public Property SlowDampLower As Double
+            Get
+                Return MaxPercent
+            End Get
+            Set(ByVal value As Double)
+                MaxPercent = value
+            End Set
+        End Property
+
+        Public Property SlowDampUpper As Double
+            Get
+                Return MinWidth
+            End Get
+            Set(ByVal value As Double)
+                MinWidth = value
+            End Set
+        End Property
+
+        Public Property ToleranceScale As Double
+            Get
+                Return PercentValue
+            End Get
+            Set(ByVal value As Double)
+                PercentValue = value
+            End Set
+        End Property
+
+        ' The names the reports read the results under.
+
+        Public ReadOnly Property DetailValue1 As Integer
+            Get
+                Return RowCount
+            End Get
+        End Property
+
+        Public ReadOnly Property DetailValue2 As Integer
+            Get
+                Return TermCount
+            End Get
+        End Property
+
+        Public ReadOnly Property DetailValue3 As Integer
+            Get
+                Return FactorCount
+            End Get
+        End Property
+
+        Public ReadOnly Property DetailValue4 As Integer
+            Get
+                Return ValueCount
+            End Get
+        End Property
+
+        Public ReadOnly Property DeviationValue As Double
+            Get
+                Return SelectedValue
+            End Get
+        End Property
+
+        Public ReadOnly Property ErrorIndex As String
+            Get
+                Return ErrorMessage
+            End Get
+        End Property
+
+        Public ReadOnly Property FinalIndex As Integer
+            Get
+                Return SelectedIndex
+            End Get
+        End Property
+
+        Public ReadOnly Property InputUnit As String
+            Get
+                Return CriterionTitle
+            End Get
+        End Property
+
+        Public ReadOnly Property ItemType As String
+            Get
+                Return CriterionShort
+            End Get
+        End Property
+
+        Public ReadOnly Property LabelText As String
+            Get
+                Return CriterionLabel
+            End Get
+        End Property
+
+        Public ReadOnly Property LastRowIndex As Integer
+            Get
+                Return FactorCount
+            End Get
+        End Property
+
+        Public ReadOnly Property LastValueIndex As Integer
+            Get
+                Return ValueCount
+            End Get
+        End Property
+
+        Public ReadOnly Property LimitValue As Double
+            Get
+                Return StandardDeviation
+            End Get
+        End Property
+
+        Public ReadOnly Property PointCount As Integer
+            Get
+                Return RowCount
+            End Get
+        End Property
+
+        Public ReadOnly Property PointNumbers As Integer()
+            Get
+                Return RowList
+            End Get
+        End Property
+
+        Public ReadOnly Property PositionUnitText As String
+            Get
+                Return GroupList
+            End Get
+        End Property
+
+        Public ReadOnly Property ReferenceIndex As Integer
+            Get
+                Return BetaCount
+            End Get
+        End Property
+
+        Public ReadOnly Property ResponseName As String
+            Get
+                Return GroupList
+            End Get
+        End Property
+
+        Public ReadOnly Property RuleCount As Integer
+            Get
+                Return MaxGroup
+            End Get
+        End Property
+
+        Public ReadOnly Property RuleNames As String()
+            Get
+                Return GroupNames
+            End Get
+        End Property
+
+        Public ReadOnly Property ScaleValue As Double
+            Get
+                Return SelectedValue
+            End Get
+        End Property
+
+        Public ReadOnly Property ShowRowTable As Integer
+            Get
+                Return ShowDetail
+            End Get
+        End Property
+
+        Public ReadOnly Property StepCount As Integer
+            Get
+                Return ValueCount
+            End Get
+        End Property
+
+        Public ReadOnly Property SumCount As Integer
+            Get
+                Return BetaCount
+            End Get
+        End Property
+
+        Public ReadOnly Property TransectCorrection As Integer
+            Get
+                Return RowCount
+            End Get
+        End Property
+
+        Public ReadOnly Property UnitLabel As String
+            Get
+                Return CriterionShort
+            End Get
+        End Property
+
+        Public ReadOnly Property UnitText As String
+            Get
+                Return CriterionShort
+            End Get
+        End Property
+
+        Public ReadOnly Property VariableCount As Integer
+            Get
+                Return MaxGroup
+            End Get
+        End Property
+
+        Public ReadOnly Property VariableName As String
+            Get
+                Return GroupList
+            End Get
+        End Property
+
+        Public ReadOnly Property VariableNames As String()
+            Get
+                Return GroupNames
+            End Get
+        End Property
+
+        Public ReadOnly Property VelocityCorrection As Integer
+            Get
+                Return TermCount
+            End Get
+        End Property
+
+        Public ReadOnly Property WeightType As String
+            Get
+                Return CriterionLabel
+            End Get
+        End Property
+
+        Public ReadOnly Property Weights As Integer()
+            Get
+                Return RowList
+            End Get
+        End Property
     End Structure
 
     ''' <summary>
