@@ -545,7 +545,7 @@ Namespace Reporting
             Next
 
             ' Uses the finished group tables; everything above must be complete before this call.
-            CrossProducts.ComputeStatistics(_lineStyle, _rulerItems, _gridCells)
+            CrossProducts.ComputeTests(_lineStyle, _rulerItems, _gridCells)
 
         End Sub
 

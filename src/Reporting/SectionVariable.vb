@@ -1013,9 +1013,17 @@ Partial Friend NotInheritable Class SectionVariable
     End Class
 
     ''' <summary>
-    ''' One cell of the correlation test grid. Only the test routines read or write it.
+    ''' One cell of the ROC curves' test grid (CrossProducts.ComputeTests): a curve's area (index 0)
+    ''' and partial area (index 1) with their standard errors, its standardized partial area and
+    ''' binormal fit; or the difference of two curves' areas.
     ''' </summary>
     Public Class GridCell
+        Public Estimate(1) As Double
+        Public StdError(1) As Double
+        Public Standardized As Double
+        Public A As Double
+        Public B As Double
+        Public Binormal(1) As Double
     End Class
 
 End Class
