@@ -719,6 +719,89 @@ Module SummaryStatistics
     End Sub
 
     ''' <summary>
+    ''' The frequency of each combination of the levels of breaks(1 To bp.NumVars) among the rows
+    ''' the filter allows, bp.NumBreaks combinations in the order first met: levels(k, g) the
+    ''' level of variable k in combination g as text, order(k, g) its place among the levels (the
+    ''' value, or the class number of a binned or interval factor), counts(g) the total frequency;
+    ''' rows(i) is the combination of row i, 0 when a value or the frequency is missing. Text
+    ''' factors take their values, binned ones the classes up to each of their upper limits and one
+    ''' above the last, numeric ones NumIntervals intervals of IntervalWidth from IntervalMin (the
+    ''' variable's range when these are missing).
+    ''' </summary>
+    Public Sub TabulateCounts(ByRef bp As ReportTypes.BreakParmType, ByRef breaks() As Factors.FactorType, ByRef levels(,) As Object, ByRef counts() As Double, ByRef order(,) As Object, ByRef rows() As Integer, ByVal panel As FENBEFEN.PanelFrm)
+        Dim n As Integer = bp.NumVars
+        Dim rowCount As Integer = CellWriter.GetCount()
+        Dim groups As New List(Of String), found As New List(Of Object())
+        Dim limits(n)() As Double, low(n) As Double, width(n) As Double, classes(n) As Integer
+        Dim weight As Double, k As Integer
+        For k = 1 To n
+            With breaks(k)
+                If .inputtype = FENBEFEN.Enums._InputType.binned Then
+                    classes(k) = StringSplitter.ParseValues(1, .UpperLimits, limits(k), -1.7E+308, 1.7E+308) + 1
+                ElseIf .inputtype = FENBEFEN.Enums._InputType.Numeric Then
+                    low(k) = If(.IntervalMin = -1.7E+308, .Var.GVS.minimum, .IntervalMin)
+                    classes(k) = Math.Max(.NumIntervals, 1)
+                    width(k) = If(.IntervalWidth = -1.7E+308, (.Var.GVS.maximum - low(k)) / classes(k), .IntervalWidth)
+                    If width(k) <= 0 Then width(k) = 1
+                End If
+            End With
+        Next k
+        ReDim rows(rowCount)
+        ReDim counts(0)
+        For i As Integer = 1 To rowCount
+            If i Mod 1000 = 0 Then ProgressReporter.DoEvents2()
+            If Not FilterEngine.IsRowAllowed(i) OrElse Not ReadWeight(bp, i, weight) Then Continue For
+            Dim cells(2 * n) As Object
+            Dim key As String = ""
+            Dim missing As Boolean = False
+            For k = 1 To n
+                Dim v As DataTypes.ValueType = breaks(k).Var
+                v.Row = i
+                Dim value As Object = CellWriter.GetVal(v)
+                If v.IsMissing Then missing = True : Exit For
+                Dim c As Integer = 0
+                Select Case breaks(k).inputtype
+                    Case FENBEFEN.Enums._InputType.binned
+                        c = classes(k)
+                        For j As Integer = 1 To classes(k) - 1
+                            If CDbl(value) <= limits(k)(j) Then c = j : Exit For
+                        Next j
+                        cells(k) = If(c < classes(k), "<= " & CStr(limits(k)(c)), "> " & CStr(limits(k)(classes(k) - 1)))
+                        cells(n + k) = c
+                    Case FENBEFEN.Enums._InputType.Numeric
+                        c = Math.Max(CInt(Math.Floor((CDbl(value) - low(k)) / width(k))) + 1, 1)
+                        If breaks(k).NumIntervals >= 1 Then c = Math.Min(c, classes(k))
+                        cells(k) = "[" & CStr(low(k) + (c - 1) * width(k)) & ", " & CStr(low(k) + c * width(k)) & ")"
+                        cells(n + k) = c
+                    Case Else
+                        cells(k) = CStr(value)
+                        cells(n + k) = value
+                End Select
+                key &= ChrW(1) & CStr(cells(k))
+            Next k
+            If missing Then Continue For
+            Dim g As Integer = groups.IndexOf(key) + 1
+            If g = 0 Then
+                groups.Add(key)
+                found.Add(cells)
+                g = groups.Count
+                ReDim Preserve counts(g)
+            End If
+            rows(i) = g
+            counts(g) += weight
+        Next i
+        bp.NumBreaks = groups.Count
+        ReDim levels(Math.Max(n, 1), Math.Max(groups.Count, 1))
+        ReDim order(Math.Max(n, 1), Math.Max(groups.Count, 1))
+        For g As Integer = 1 To groups.Count
+            For k = 1 To n
+                levels(k, g) = found(g - 1)(k)
+                order(k, g) = found(g - 1)(n + k)
+            Next k
+        Next g
+    End Sub
+
+    ''' <summary>
     ''' The two-by-two table of break group group: counts(r, c) is the total frequency of the
     ''' group's rows whose row variable (breaks(rowVar)) has its r-th smallest value and whose
     ''' column variable (breaks(colVar)) its c-th; rowNames and colNames hold those values. Rows
