@@ -6,15 +6,15 @@ Partial Public NotInheritable Class Props2corr2014
     Private Sub ComputeCorrelation()
 
         'Copy the cell counts
-        _cellRow.N11 = _calcState.InputRecord.N11
-        _cellRow.N12 = _calcState.InputRecord.N12
-        _cellRow.N21 = _calcState.InputRecord.N21
-        _cellRow.N22 = _calcState.InputRecord.N22
+        _cellRow.N11 = _calcState.InputRecord.Count11
+        _cellRow.N12 = _calcState.InputRecord.Count12
+        _cellRow.N21 = _calcState.InputRecord.Count21
+        _cellRow.N22 = _calcState.InputRecord.Count22
         ' The checks below read the Cells copy, not the row-level fields.
-        _cellRow.Cells.N11 = _calcState.InputRecord.N11
-        _cellRow.Cells.N12 = _calcState.InputRecord.N12
-        _cellRow.Cells.N21 = _calcState.InputRecord.N21
-        _cellRow.Cells.N22 = _calcState.InputRecord.N22
+        _cellRow.Cells.N11 = _calcState.InputRecord.Count11
+        _cellRow.Cells.N12 = _calcState.InputRecord.Count12
+        _cellRow.Cells.N21 = _calcState.InputRecord.Count21
+        _cellRow.Cells.N22 = _calcState.InputRecord.Count22
 
         'No negative counts
         If (_cellRow.Cells.N11 < 0 Or _cellRow.Cells.N12 < 0 Or _cellRow.Cells.N21 < 0 Or _cellRow.Cells.N22 < 0) Then

@@ -4,10 +4,10 @@ Namespace FENBEFEN
 Partial Public NotInheritable Class Props2corr2014
 
     Private Sub ComputeStatistics()
-        _calcState.vSampleFreq1 = _calcState.InputRecord.vSampleFreq1
-        _calcState.vSampleFreq2 = _calcState.InputRecord.vSampleFreq2
-        _calcState.vSampleProp1 = _calcState.InputRecord.vSampleProp1
-        _calcState.vSampleProp2 = _calcState.InputRecord.vSampleProp2
+        _calcState.vSampleFreq1 = _calcState.InputRecord.Count11
+        _calcState.vSampleFreq2 = _calcState.InputRecord.Count21
+        _calcState.vSampleProp1 = _calcState.InputRecord.Count12
+        _calcState.vSampleProp2 = _calcState.InputRecord.Count22
         ' AliasDefn 1 replaces each zero cell with vSamplesize, and 2 adds vSamplesize to all four
         ' cells. For example, with cells 0, 5, 3, 2 and vSamplesize 0.5, mode 1 gives 0.5, 5, 3, 2
         ' and mode 2 gives 0.5, 5.5, 3.5, 2.5.

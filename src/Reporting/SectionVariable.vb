@@ -654,10 +654,6 @@ Partial Friend NotInheritable Class SectionVariable
         Dim Kappa As Double
         Dim LowerCount As Integer
         Dim MaxN As Double
-        Dim N11 As Double
-        Dim N12 As Double
-        Dim N21 As Double
-        Dim N22 As Double
         Dim nn As Double
         Dim NumDiff As Integer
         Dim Psi As Integer
@@ -665,10 +661,6 @@ Partial Friend NotInheritable Class SectionVariable
         Dim Row2Total As Double
         Dim Total As Double
         Dim UpperCount As Integer
-        Dim vSampleFreq1 As Double
-        Dim vSampleFreq2 As Double
-        Dim vSampleProp1 As Double
-        Dim vSampleProp2 As Double
     End Structure
 
     ''' <summary>
