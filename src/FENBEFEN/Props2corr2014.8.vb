@@ -56,6 +56,7 @@ Partial Public NotInheritable Class Props2corr2014
 
         'Place titles
         FillReportFields()
+        LoadTable()
 
         _calcState.LineCount = 0
         _calcState.SectionFlag = 0
