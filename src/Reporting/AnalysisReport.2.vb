@@ -365,8 +365,8 @@ Partial Friend NotInheritable Class AnalysisReport
 			WriteGroupTable()
 		End If
 
-		If Grids(187).ParagraphValues(0) = 1 Then WriteSupplementReport1()
-		If Grids(188).ParagraphValues(0) = 1 Then WriteSupplementReport2()
+		If Grids(187).ParagraphValues(0) = 1 Then ShowCoefficientLabels()
+		If Grids(188).ParagraphValues(0) = 1 Then ShowCoefficientStrings()
 
 		If Parameters2.modelCode = 0 Then
 			If Grids(38).ParagraphValues(0) = 1 Then WriteBaseTerms()

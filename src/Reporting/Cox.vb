@@ -108,7 +108,6 @@ Partial Module Cox
         Dim ClassificationTable2(,) As Double
         Dim Classifier As SectionVariable.StorageType
         Dim ClassTable(,) As Double
-        Dim CoefficientText() As String
         Dim ConEps As Double
         Dim ConfidenceText As String
         Dim ConstLev As String
@@ -116,15 +115,11 @@ Partial Module Cox
         Dim ContrastType As Integer
         Dim ControlGroup As Integer
         Dim ConvergenceTolerance As Double
-        Dim Counts() As Double
         Dim CovariateCount As Integer
         Dim CriticalValue As Double
         Dim CurrentX As Integer
-        Dim CutoffCount As Integer
         Dim CutoffCounts(,,) As Double
         Dim Cutoffs() As Double
-        Dim CutPointCount As Integer
-        Dim CutPoints() As Double
         Dim DegreesOfFreedom As Double
         Dim DepVar As Integer
         Dim Deviance As Double
@@ -194,7 +189,6 @@ Partial Module Cox
         Dim Median(,) As Double
         Dim Message As String
         Dim MinChi2 As Double
-        Dim Model As CategoryModels.MdlModelType
         Dim modelCode As Integer
         Dim ModelID As Integer
         Dim ModelLogLike As Double
@@ -214,17 +208,14 @@ Partial Module Cox
         Dim NIN As Integer
         Dim Nobs As Double
         Dim NPred As Integer
-        Dim NullLogLike As Double
         Dim NullsOption As Integer
         Dim NumCatVar As Integer
         Dim NumCutoffs As Integer
         Dim numExtraTerms As Integer
         Dim NumFactors As Integer
-        Dim NumGroups As Integer
         Dim NumGroupsLess1 As Integer
         Dim numInteractions As Integer
         Dim NumModels As Integer
-        Dim NumObs As Integer
         Dim NumParameters As Integer
         Dim NumSolutions As Integer
         Dim NumSVR As Integer
@@ -263,7 +254,6 @@ Partial Module Cox
         Dim ResponseCount As Integer
         Dim ResponseIndex As Integer
         Dim ResponseVar As Integer
-        Dim ResponseVarIndex As Integer
         Dim ResVar As Integer
         Dim RowWeights() As Double
         Dim RSq As Double
@@ -276,6 +266,8 @@ Partial Module Cox
         Dim SearchMethod As Integer
         Dim Settings As SectionVariable.StorageType
         Dim ShowReport As Integer
+        ''' <summary>How the prior probabilities of the groups are taken (AnalysisReport's observation reader).</summary>
+        Dim StatusText As String
         Dim Store As SectionVariable.StorageType
         Dim StoreInfo As SectionVariable.StorageType
         Dim StoreResults As Integer
@@ -298,7 +290,6 @@ Partial Module Cox
         Dim ValidationCol As Integer
         Dim ValidationTable(,) As Double
         Dim WCol As Integer
-        Dim Weights() As Double
         Dim WeightVar As Integer
         Dim WF As Integer
         Dim X2Const As Double
@@ -309,6 +300,80 @@ Partial Module Cox
         Dim ZValue As Double
         Dim modelSubtype As Integer
         Dim ObsWeights() As Double
+
+        ''' <summary>
+        ''' The fit engine (LogLinearModelHelpers) reads the model, the number of observations and
+        ''' of groups under these names; the reports set them as ReportData, Nobs and GroupCount.
+        ''' </summary>
+        ReadOnly Property Model As CategoryModels.MdlModelType
+            Get
+                Return ReportData
+            End Get
+        End Property
+        Property NumObs As Integer
+            Get
+                Return CInt(Nobs)
+            End Get
+            Set(ByVal value As Integer)
+                Nobs = value
+            End Set
+        End Property
+        Property NumGroups As Integer
+            Get
+                Return GroupCount
+            End Get
+            Set(ByVal value As Integer)
+                GroupCount = value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' The logistic reports read what the engine computes under these names: the groups'
+        ''' weights and counts (GroupWeights, GroupCounts, index 0 the totals), the intercept-only
+        ''' log-likelihood (LogLikeNull), the cutoffs of the classification table (Cutoffs, 1 To
+        ''' NumCutoffs + 1), the fitted equations (Equations) and the reference group (RefGroup).
+        ''' </summary>
+        ReadOnly Property Weights As Double()
+            Get
+                Return GroupWeights
+            End Get
+        End Property
+        ReadOnly Property Counts As Double()
+            Get
+                If GroupCounts Is Nothing Then Return Nothing
+                Return Array.ConvertAll(GroupCounts, Function(count) CDbl(count))
+            End Get
+        End Property
+        ReadOnly Property NullLogLike As Double
+            Get
+                Return LogLikeNull
+            End Get
+        End Property
+        ReadOnly Property CutPoints As Double()
+            Get
+                Return Cutoffs
+            End Get
+        End Property
+        ReadOnly Property CutPointCount As Integer
+            Get
+                Return If(Cutoffs Is Nothing, 0, NumCutoffs + 1)
+            End Get
+        End Property
+        ReadOnly Property CutoffCount As Integer
+            Get
+                Return CutPointCount
+            End Get
+        End Property
+        ReadOnly Property CoefficientText As String()
+            Get
+                Return Equations
+            End Get
+        End Property
+        ReadOnly Property ResponseVarIndex As Integer
+            Get
+                Return RefGroup
+            End Get
+        End Property
     End Structure
 
     ''' <summary>

@@ -73,48 +73,7 @@ Partial Friend NotInheritable Class ReportBuilder12
     ''' without a response), under that section's title.
     ''' </summary>
     Private Sub StorePredictions()
-        Dim groups As Integer = _dataSet.GroupCount
-        Dim sums(groups, groups) As Double
-        Dim weights(groups) As Double
-        For obs As Integer = 1 To _dataSet.Nobs
-            With _observations(obs)
-                If .PredGroup < 1 OrElse .Pred Is Nothing Then Continue For
-                Select Case _dataSet.ModelType
-                    Case 2
-                        If .CI(0) < 1 OrElse .CI(0) = .PredGroup Then Continue For
-                    Case 3
-                        If .YMissing <> 1 Then Continue For
-                End Select
-                Dim observed As Integer = Math.Max(.CI(0), 0)
-                weights(observed) += .Weight
-                For g As Integer = 1 To groups
-                    sums(observed, g) += .Weight * .Pred(g).Value
-                Next
-            End With
-        Next
-        _report.TitleRuler = _rulers(6)
-        ReportPrinter.WriteTitleBlock(_report)
-        ReportPrinter.ApplyTabStops(_rulers(1), _report)
-        ReportPrinter.ApplyFormatting(_report, 1, 1)
-        ReportPrinter.WriteTitle2(StringTable.GetString(Choose(_dataSet.ModelType, 866611, 609880, 866662)), 0, _report)
-        ReportPrinter.ApplyTabStops(_rulers(9), _report)
-        Dim cells(7) As Object
-        cells(1) = _dataSet.ReportData.VLab(_dataSet.ResponseIndex)
-        For g As Integer = 1 To Math.Min(groups, 6)
-            cells(g + 1) = _dataSet.ReportData.Cat(0).C(g)
-        Next
-        ReportPrinter.WriteRow(cells(1), 0, cells(2), 0, cells(3), 0, cells(4), 0, cells(5), 0, cells(6), 0, cells(7), 0, _report)
-        ReportPrinter.ApplyFormatting(_report, 0, 0)
-        For observed As Integer = 0 To groups
-            If weights(observed) <= 0 Then Continue For
-            ReDim cells(7)
-            cells(1) = If(observed > 0, CStr(_dataSet.ReportData.Cat(0).C(observed)), "")
-            For g As Integer = 1 To Math.Min(groups, 6)
-                cells(g + 1) = ValueFormatter.FormatValue(sums(observed, g) / weights(observed), YFormat)
-            Next
-            ReportPrinter.WriteRow(cells(1), 0, cells(2), DoubleFlag, cells(3), DoubleFlag, cells(4), DoubleFlag, cells(5), DoubleFlag, cells(6), DoubleFlag, cells(7), DoubleFlag, _report)
-        Next
-        ReportPrinter.WriteSectionBreaks(_report)
+        LogLinearModelHelpers.WriteGroupPredictions(_dataSet, _observations, _dataSet.ReportData.VLab(_dataSet.ResponseIndex), YFormat, DoubleFlag, _report, _rulers)
     End Sub
 
     ''' <summary>
@@ -124,48 +83,7 @@ Partial Friend NotInheritable Class ReportBuilder12
     ''' settingsSlot, the editing switch slot editSlot; the picture is counted in _bootstrapCount.
     ''' </summary>
     Private Sub FillPlotData(ByVal column As Integer, ByVal kind As Integer, ByVal settingsSlot As Integer, ByVal editSlot As Integer, ByVal titleSlot As Integer)
-        Dim sp As ScatterPlots.SpInParmsType
-        Dim data(0) As ScatterPlots.PlotArrayType
-        Dim groups As Integer = _dataSet.GroupCount
-        Dim reference As Integer = _dataSet.ReportData.Cat(0).RefIndex
-        Dim n As Integer = 0
-        For obs As Integer = 1 To _dataSet.Nobs
-            With _observations(obs)
-                If .Pred Is Nothing OrElse .Xd Is Nothing OrElse column > .Xd.GetUpperBound(0) Then Continue For
-                For g As Integer = 1 To groups
-                    If g = reference Then Continue For
-                    Dim p As Double = .Pred(g).Value
-                    Dim indicator As Double = If(.CI(0) = g, 1.0, 0.0)
-                    Dim y As Double
-                    Select Case kind
-                        Case 0 : y = p
-                        Case 1 : y = indicator - p
-                        Case 2 : y = If(p > 0 AndAlso p < 1, (indicator - p) / Math.Sqrt(p * (1 - p)), -1.7E+308)
-                        Case Else : y = If(p > 0 AndAlso reference > 0 AndAlso .Pred(reference).Value > 0, Math.Log(p / .Pred(reference).Value), -1.7E+308)
-                    End Select
-                    n += 1
-                    ReDim Preserve data(n)
-                    data(n).X = .Xd(column)
-                    data(n).Y = y
-                    data(n).Group = g
-                    data(n).F = 1
-                    data(n).W = .Weight
-                Next
-            End With
-        Next
-        If n = 0 Then Exit Sub
-        sp.NumRows = n
-        sp.NumGroups = groups
-        ReDim sp.GroupName(groups)
-        For g As Integer = 1 To groups
-            sp.GroupName(g) = CStr(_dataSet.ReportData.Cat(0).C(g))
-        Next
-        sp.Labels.X = _dataSet.ReportData.df(column).Label
-        sp.Labels.Y = _noteLines(titleSlot)
-        sp.Labels.G = _dataSet.ReportData.VLab(_dataSet.ResponseIndex)
-        sp.Labels.T = sp.Labels.Y
-        sp.EditInteractive = CInt(_bandItems(editSlot).ParagraphValues(0))
-        PlotWriter2.WritePlot(sp, data, _bootstrapCount, _plotLabels, _bandItems(settingsSlot).ParagraphValues(0), _panelForm)
+        LogLinearModelHelpers.WritePredictionPlot(_dataSet, _observations, column, kind, _noteLines(titleSlot), _dataSet.ReportData.VLab(_dataSet.ResponseIndex), CInt(_bandItems(editSlot).ParagraphValues(0)), _bandItems(settingsSlot).ParagraphValues(0), _bootstrapCount, _plotLabels, _panelForm)
     End Sub
 
     ''' <summary>The ROC curve of each group: sensitivity against 1 - specificity over the cutoffs.</summary>
@@ -188,43 +106,7 @@ Partial Friend NotInheritable Class ReportBuilder12
     ''' (x, y) of its counts at each cutoff, one line per group and value.
     ''' </summary>
     Private Sub CutoffPlot(ByVal x As Func(Of Double, Double, Double, Double), ByVal values As Func(Of Double, Double, Double()))
-        Dim sp As ScatterPlots.SpInParmsType
-        Dim data(0) As ScatterPlots.PlotArrayType
-        Dim n As Integer = 0, lines As Integer = 0
-        Dim names As New List(Of String) From {""}
-        For g As Integer = 1 To _dataSet.GroupCount
-            Dim first As Integer = lines
-            For k As Integer = 1 To _dataSet.CutoffCount
-                Dim cell As SectionVariable.ResultSet = Nothing
-                cell.TruePositive = _dataSet.CutoffCounts(1, g, k)
-                cell.FalsePositive = _dataSet.CutoffCounts(0, g, k)
-                cell.FalseNegative = _dataSet.Weights(g) - cell.TruePositive
-                cell.TrueNegative = _dataSet.Weights(0) - cell.TruePositive - cell.FalsePositive - cell.FalseNegative
-                CrossProducts.ComputeRates(cell)
-                If cell.Sensitivity = -1.7E+308 OrElse cell.Specificity = -1.7E+308 Then Continue For
-                Dim ys() As Double = values(cell.Sensitivity, cell.Specificity)
-                For v As Integer = 0 To ys.Length - 1
-                    n += 1
-                    ReDim Preserve data(n)
-                    data(n).X = x(cell.Sensitivity, cell.Specificity, _dataSet.Cutoffs(k))
-                    data(n).Y = ys(v)
-                    data(n).Group = first + v + 1
-                    data(n).F = 1
-                    data(n).W = 1
-                    lines = Math.Max(lines, first + v + 1)
-                Next
-            Next
-            Do While names.Count <= lines
-                names.Add(CStr(_dataSet.ReportData.Cat(0).C(g)))
-            Loop
-        Next
-        If n = 0 Then Exit Sub
-        sp.NumRows = n
-        sp.NumGroups = lines
-        sp.GroupName = names.ToArray()
-        sp.Labels.G = _dataSet.ReportData.VLab(_dataSet.ResponseIndex)
-        PlotWriter2.AddMetaFile(sp, _bootstrapCount, _plotLabels, "ROC")
-        PlotWriter2.DrawScatterPlot(sp, data, True)
+        LogLinearModelHelpers.WriteCutoffPlot(_dataSet, x, values, _dataSet.ReportData.VLab(_dataSet.ResponseIndex), _bootstrapCount, _plotLabels)
     End Sub
 
 End Class
