@@ -11,10 +11,12 @@ Partial Friend NotInheritable Class AnalysisReport
     ''' <summary>
     ''' The settings of the fit from the slots BuildReport read, under the names the search and
     ''' the fit read them, as ReportBuilder12.InitializeModel sets its twin's: the search (slot
-    ''' 26), its term limit (slot 125), the predictions kept for the row table and its plots, and
-    ''' the limits' normal quantile.
+    ''' 26), its term limit (slot 125), the predictions kept for the row table and its plots, the
+    ''' limits' normal quantile, and the place of the first categorical variable's index in an
+    ''' observation (the numeric X variables come first among the variables).
     ''' </summary>
     Private Sub PrepareData()
+        Parameters2.CIOffset = Parameters2.numYVars
         Parameters2.Reduce = Parameters2.Parallel
         Parameters2.MaxXVar = Parameters2.maxTerms
         Parameters2.SavePred = Parameters2.hasExtraFlag

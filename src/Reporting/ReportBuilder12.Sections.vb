@@ -11,6 +11,7 @@ Partial Friend NotInheritable Class ReportBuilder12
     Private Sub InitializeModel()
         _dataSet.NvX = _dataSet.FactorMissingCount
         _dataSet.NumCatVar = _dataSet.CovariateCount
+        _dataSet.CIOffset = _dataSet.NvX
         _dataSet.YCol = _dataSet.ResponseIndex
         _dataSet.WeightVar = _dataSet.BlockCount
         _dataSet.WCol = If(_dataSet.BlockCount > 0, _dataSet.BlockIndex, 0)
