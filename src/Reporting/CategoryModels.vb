@@ -504,7 +504,7 @@ Partial Module CategoryModels
         Dim LSMean() As LinTestType
         Dim Lvl() As Integer
         Dim NameLevels() As String
-        Dim NameVars() As Double
+        Dim NameVars() As String
         Dim NumVars As Integer
         Dim Term As Integer
         Dim [Type] As Integer
@@ -522,7 +522,7 @@ Partial Module CategoryModels
             End If
             If Lvl IsNot Nothing Then cloned.Lvl = CType(Lvl.Clone, Integer())
             If NameLevels IsNot Nothing Then cloned.NameLevels = CType(NameLevels.Clone, String())
-            If NameVars IsNot Nothing Then cloned.NameVars = CType(NameVars.Clone, Double())
+            If NameVars IsNot Nothing Then cloned.NameVars = CType(NameVars.Clone, String())
             If VarId IsNot Nothing Then cloned.VarId = CType(VarId.Clone, Integer())
             Return cloned
         End Function
