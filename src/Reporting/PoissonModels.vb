@@ -508,24 +508,18 @@ Partial Friend NotInheritable Class PoissonModels
     End Structure
 
     <Serializable()> Public Structure ObservationRecord
-        Dim A16 As MLObsType
         Dim ActualY As Double
         Dim Data As MLObsType
         Dim DfBeta As Double
-        Dim Diag As RowFitType
         Dim DifAsRowVPY As Double
         Dim Distance As Double
         Dim Estimate As Double
         Dim Obs As MLObsType
-        Dim Observation As MLObsType
         Dim Observations As MLObsType
-        Dim Other As Double
         Dim pra As Double
         Dim Pred As RowFitType
-        Dim Predicted As Double
         Dim PredictedValue As Double
         Dim Predictors As MLObsType
-        Dim RawRowData As RowFitType
         Dim RobPredSE As Double
         Dim RobustWeight As Double
         Dim Transformed As Double
@@ -539,6 +533,38 @@ Partial Friend NotInheritable Class PoissonModels
         ReadOnly Property Actual As Double
             Get
                 Return ActualY
+            End Get
+        End Property
+        ' ReportBuilder5 reads the response as Predicted and Other, the design row as A16 and
+        ' Observation, and the fit as Diag and RawRowData.
+        ReadOnly Property Predicted As Double
+            Get
+                Return ActualY
+            End Get
+        End Property
+        ReadOnly Property Other As Double
+            Get
+                Return ActualY
+            End Get
+        End Property
+        ReadOnly Property A16 As MLObsType
+            Get
+                Return Obs
+            End Get
+        End Property
+        ReadOnly Property Observation As MLObsType
+            Get
+                Return Obs
+            End Get
+        End Property
+        ReadOnly Property Diag As RowFitType
+            Get
+                Return Pred
+            End Get
+        End Property
+        ReadOnly Property RawRowData As RowFitType
+            Get
+                Return Pred
             End Get
         End Property
         ReadOnly Property ActualValue As Double
@@ -733,7 +759,6 @@ Partial Friend NotInheritable Class PoissonModels
         Dim CooksD As Double
         Dim CovRatio As Double
         Dim cv As Double
-        Dim DFBet() As Double
         Dim DfBetas() As Double
         Dim Dffits As Double
         Dim Diagnostic1 As Double
@@ -746,22 +771,17 @@ Partial Friend NotInheritable Class PoissonModels
         Dim Estimate As Double
         Dim FitStdError As Double
         Dim Fitted As Double
-        Dim Hat As Integer
         Dim HatDiag As Integer
         Dim HatDiagonal As Integer
         Dim Leverage As Double
-        Dim MeanCI As ConfidenceLimits.ConLimType
         Dim MeanLimits As ConfidenceLimits.ConLimType
         Dim Measure1 As Double
         Dim Measure2 As Double
         Dim Measure3 As Double
         Dim Measure4 As Double
-        Dim Observed As Double
         Dim ObservedValue As Double
-        Dim PredCI As ConfidenceLimits.ConLimType
         Dim Prediction As ConfidenceLimits.ConLimType
         Dim PredLimits As ConfidenceLimits.ConLimType
-        Dim PressResid As Double
         Dim PressResidual As Double
         Dim pry As Double
         Dim Resid As Double
@@ -771,7 +791,6 @@ Partial Friend NotInheritable Class PoissonModels
         Dim StdResidual As Double
         Dim StudentizedResid As Integer
         Dim StudentizedResidual As Double
-        Dim StudentResid As Integer
         Dim StudentResidual As Double
         Dim TestStatistic As Double
         Dim TolXi As Double
@@ -784,9 +803,48 @@ Partial Friend NotInheritable Class PoissonModels
         ' The regression reports read a row's fit under these names as well: the fitted value,
         ' residual, limits of the mean and of a prediction, standardized and deleted residuals,
         ' leverage, DFFITS, covariance ratio, Cook's distance and the residual's variance.
+        ''' <summary>The leverage; the fit of MRType.Row is given and read under this name.</summary>
+        Property Hat As Double
+            Get
+                Return Leverage
+            End Get
+            Set(value As Double)
+                Leverage = value
+            End Set
+        End Property
         ReadOnly Property Predicted As Double
             Get
                 Return Yhat
+            End Get
+        End Property
+        ReadOnly Property MeanCI As ConfidenceLimits.ConLimType
+            Get
+                Return MeanLimits
+            End Get
+        End Property
+        ReadOnly Property PredCI As ConfidenceLimits.ConLimType
+            Get
+                Return PredLimits
+            End Get
+        End Property
+        ReadOnly Property PressResid As Double
+            Get
+                Return PressResidual
+            End Get
+        End Property
+        ReadOnly Property StudentResid As Double
+            Get
+                Return StdResidual
+            End Get
+        End Property
+        ReadOnly Property Observed As Double
+            Get
+                Return StdResidual
+            End Get
+        End Property
+        ReadOnly Property DFBet As Double()
+            Get
+                Return DfBetas
             End Get
         End Property
         ReadOnly Property Mean As Double
