@@ -7,7 +7,8 @@ Namespace Reporting
 ''' The least-squares steps of the multiple regressions (BootSettings.MRType): design columns
 ''' 1 To NX (Mdl.df(column + Mdl.Intercept)) with the response at MCY = MC = NX + 1, the columns
 ''' in the fit i(1 To NAX) with i(0) = 0 (the intercept) and i(NAX + 1) = MCY, and the cell of
-''' columns a and b in A, AX, C and XX at (IR(a, b), IC(a, b)) = (lower, higher).
+''' columns a and b in A, AX, C, XX and Corr at (IR(a, b), IC(a, b)), the block and offset of the
+''' packed symmetric storage MatrixPrinter prints them from (MapToBlockIndex).
 ''' </summary>
 Module RegressionSolver
 
@@ -85,18 +86,17 @@ Module RegressionSolver
         mr.NX = nx
         mr.MCY = nx + 1
         mr.MC = mr.MCY
-        mr.MaxRIndex = mr.MC
-        mr.MaxCIndex = mr.MC
-        mr.NNr = mr.MCY
-        mr.NNc = mr.MCY
         ReDim mr.IR(mr.MC, mr.MC)
         ReDim mr.IC(mr.MC, mr.MC)
         For a As Integer = 0 To mr.MC
             For b As Integer = 0 To mr.MC
-                mr.IR(a, b) = Math.Min(a, b)
-                mr.IC(a, b) = Math.Max(a, b)
+                MatrixPrinter.MapToBlockIndex(a, b, mr.IR(a, b), mr.IC(a, b))
             Next
         Next
+        mr.NNr = mr.IR(mr.MCY, mr.MCY)
+        mr.NNc = mr.IC(mr.MCY, mr.MCY)
+        mr.MaxRIndex = mr.NNr
+        mr.MaxCIndex = If(mr.NNr > 1, 32000, mr.NNc)
         Dim all(nx) As Integer
         For k As Integer = 1 To nx
             all(k) = k
