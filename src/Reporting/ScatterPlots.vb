@@ -817,13 +817,23 @@ Partial Module ScatterPlots
         Dim NumGroups As Integer
     End Structure
 
-    ''' <summary>One point of a line plot: censor 1 marks a censored time drawn as a tick.</summary>
+    ''' <summary>
+    ''' One point of a line plot: censor 1 marks a censored time drawn as a tick. A control chart
+    ''' point marks Y, Lower or Upper with its flag, names the run rule it breaks (Runs), and has
+    ''' its X axis label and a label of its own.
+    ''' </summary>
     <Serializable()> Structure LinePlotPointType
         Dim X As Double
         Dim Y As Double
         Dim Lower As Double
         Dim Upper As Double
         Dim Censor As Integer
+        Dim Flag As Boolean
+        Dim LowerFlag As Boolean
+        Dim UpperFlag As Boolean
+        Dim Runs As Integer
+        Dim Label As String
+        Dim PointLabel As String
     End Structure
 
     <Serializable()> Structure LineStructure : Implements ICloneable
@@ -1382,8 +1392,8 @@ Partial Module ScatterPlots
 
         ''' <summary>
         ''' Starting values for a rose plot: four axes, the legend, titles, plot data and layout reset,
-        ''' and the circles, lines and labels of the rose drawn once in black. InString is the saved
-        ''' form setting; its values are read by LoadParms.
+        ''' and the circles, lines and labels of the rose drawn once in black; then InString, the
+        ''' settings the rose plot window edits, read over them as Serialize writes them.
         ''' </summary>
         Friend Sub Initialize(ByVal InString As String)
             ReDim Axis(3)
@@ -1428,6 +1438,7 @@ Partial Module ScatterPlots
             ShowMagnitudeLine = 1
             ReferenceCircleRadius = 1
             HistogramBasePercent = 0
+            If Len(InString) > 0 Then ReadSettings(InString)
         End Sub
 
         Friend Sub LoadParms(ByVal InString As String)
