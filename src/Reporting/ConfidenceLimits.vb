@@ -16,15 +16,35 @@ Partial Module ConfidenceLimits
     ''' One category node of the procedure tree and the procedures under it, numbered from 1.
     ''' </summary>
     <Serializable()> Structure CategoryRule
-        Dim CategoryName As String
         Dim Description As String
         Dim GroupNumber As Integer
-        Dim Id As Integer
-        Dim Keywords As String
         Dim OriginalOrder() As Integer
-        Dim ProcIds() As Integer
         Dim ProcNumber As Integer
         Dim SubGroupNumber As Integer
+
+        ' The start window reads the node's title, its group (0 past the last node) and its
+        ' procedures under the names below; PassForm.FillNode sets them as Description,
+        ' GroupNumber and OriginalOrder.
+        ReadOnly Property CategoryName As String
+            Get
+                Return Description
+            End Get
+        End Property
+        ReadOnly Property Keywords As String
+            Get
+                Return Description
+            End Get
+        End Property
+        ReadOnly Property Id As Integer
+            Get
+                Return GroupNumber
+            End Get
+        End Property
+        ReadOnly Property ProcIds As Integer()
+            Get
+                Return OriginalOrder
+            End Get
+        End Property
     End Structure
 
     ''' <summary>
