@@ -28,7 +28,7 @@ Partial Public NotInheritable Class PassForm
     Friend WithEvents GuideMenuItem1 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents GuideMenuItem2 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ListPanel As RENLEVO1.PanelNC
-    Friend WithEvents MainButtonStrip As RENLEVO1.PanelNC
+    Friend WithEvents MainButtonStrip As System.Windows.Forms.FlowLayoutPanel
     Friend WithEvents MainTopPnl As RENLEVO1.PanelNC
     Friend WithEvents PASSHelpLinkLbl As RENLEVO1.LabelNC
     Friend WithEvents PrimaryFocusControl As RENLEVO1.PanelNC
@@ -1288,7 +1288,7 @@ Partial Public NotInheritable Class PassForm
         Me.GuideButton2 = New RENLEVO1.ButtonOrange()
         Me.LinkLabel = New RENLEVO1.LabelNC()
         Me.ListPanel = New RENLEVO1.PanelNC()
-        Me.MainButtonStrip = New RENLEVO1.PanelNC()
+        Me.MainButtonStrip = New System.Windows.Forms.FlowLayoutPanel()
         Me.MainTopPnl = New RENLEVO1.PanelNC()
         Me.PASSHelpLinkLbl = New RENLEVO1.LabelNC()
         Me.PrimaryFocusControl = New RENLEVO1.PanelNC()
@@ -6890,20 +6890,18 @@ Partial Public NotInheritable Class PassForm
         '
         'LinkLabel
         '
-        Me.LinkLabel.Location = New System.Drawing.Point(1336, 2)
-        Me.LinkLabel.Size = New System.Drawing.Size(120, 20)
+        Me.LinkLabel.Dock = System.Windows.Forms.DockStyle.Top
         Me.LinkLabel.Name = "LinkLabel"
         '
         'ListPanel
         '
-        Me.ListPanel.Location = New System.Drawing.Point(1460, 2)
-        Me.ListPanel.Size = New System.Drawing.Size(100, 28)
+        Me.ListPanel.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ListPanel.Name = "ListPanel"
         '
         'MainButtonStrip
         '
-        Me.MainButtonStrip.Location = New System.Drawing.Point(1564, 2)
-        Me.MainButtonStrip.Size = New System.Drawing.Size(100, 28)
+        Me.MainButtonStrip.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.MainButtonStrip.AutoScroll = True
         Me.MainButtonStrip.Name = "MainButtonStrip"
         '
         'MainTopPnl
@@ -7084,9 +7082,9 @@ Partial Public NotInheritable Class PassForm
         Me.MainTopPnl.Controls.Add(Me.FilterLbl)
         Me.MainTopPnl.Controls.Add(Me.GuideButton1)
         Me.MainTopPnl.Controls.Add(Me.GuideButton2)
-        Me.MainTopPnl.Controls.Add(Me.LinkLabel)
-        Me.MainTopPnl.Controls.Add(Me.ListPanel)
-        Me.MainTopPnl.Controls.Add(Me.MainButtonStrip)
+        Me.ContentPanel.Controls.Add(Me.ListPanel)
+        Me.ListPanel.Controls.Add(Me.MainButtonStrip)
+        Me.ListPanel.Controls.Add(Me.LinkLabel)
         Me.MainTopPnl.Controls.Add(Me.PASSHelpLinkLbl)
         Me.MainTopPnl.Controls.Add(Me.PrimaryFocusControl)
         Me.MainTopPnl.Controls.Add(Me.PrintButton)
