@@ -7225,7 +7225,7 @@ Partial Public NotInheritable Class PanelFrm
         Me.SplitContainerA.Name = "SplitContainerA"
         Me.SplitContainerA.Orientation = System.Windows.Forms.Orientation.Horizontal
         Me.SplitContainerA.Panel1.Controls.Add(Me.HeaderPanel)
-        Me.SplitContainerA.Panel2.Controls.Add(Me.RichTextBox_Notes)
+        Me.SplitContainerA.Panel2.Controls.Add(Me.HostPanel)
         Me.RichTextBox_Notes.Dock = System.Windows.Forms.DockStyle.Fill
         Me.RichTextBox_Notes.Name = "RichTextBox_Notes"
         '
@@ -7598,7 +7598,7 @@ Partial Public NotInheritable Class PanelFrm
         Me.HeaderPanel.Controls.Add(Me.FooterPanel3)
         Me.HeaderPanel.Controls.Add(Me.GreenButton)
         Me.HeaderPanel.Controls.Add(Me.HelpButton)
-        Me.MainPanel2.Controls.Add(Me.HostPanel)
+        Me.MainPanel2.Controls.Add(Me.RichTextBox_Notes)
         Me.HeaderPanel.Controls.Add(Me.NavButton)
         Me.HeaderPanel.Controls.Add(Me.OpenButton)
         Me.HeaderPanel.Controls.Add(Me.PanelA)
