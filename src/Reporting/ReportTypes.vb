@@ -155,7 +155,6 @@ Partial Module ReportTypes
         Public MultiSubType As Integer
         Public NoInt As Integer
         Public Number As Integer
-        Public ObjectType As Integer
         Public PageIndex As Integer
         Public PanelIndex As Integer
         Public PanelNum As Integer
@@ -210,7 +209,6 @@ Partial Module ReportTypes
         Public VarIndex As Integer
         Public VarTop As Integer
         Public Visible As Integer
-        Public YLocation As Integer
         Public YVars As Integer
 
         Public ReadOnly Property Arg As Object()
@@ -502,10 +500,22 @@ Partial Module ReportTypes
             End Get
         End Property
         ' The panel builds its controls from the fields the layout line sets (ButtonMetrics.DispatchRecord):
-        ' the type, the tab, the top, the left edge and label width, the height, the width and the caption.
+        ' the type, the tab, the top, the left edge and label width, the height, the width, the caption
+        ' and the place in the tab.
         Public ReadOnly Property ControlType As Integer
             Get
                 Return TypeCode
+            End Get
+        End Property
+        Public ReadOnly Property ObjectType As Integer
+            Get
+                Return TypeCode
+            End Get
+        End Property
+        ''' <summary>The control's place in its tab, which orders the tab stops.</summary>
+        Public ReadOnly Property YLocation As Integer
+            Get
+                Return Index
             End Get
         End Property
         Public ReadOnly Property TabNumber As Integer
