@@ -51,16 +51,16 @@ Partial Module EigenSolver
                             If x.StandardError > 0 Then
                                 dfr = Abs((x.GroupMeans(x.GroupOrder(i)) - x.GroupMeans(x.GroupOrder(j))) / x.StandardError)
                                 ' Only the upper triangle is computed. Row j ran earlier in the
-                                ' outer loop, so SignificanceMatrix(j, i) is already filled when i
+                                ' outer loop, so PairMatrix(j, i) is already filled when i
                                 ' > j.
                                 If i < j Then
                                     jsig = NormalDistribution.AdjustThreshold(dfr, df2, x.DistributionOption)
                                     If x.TestMethod = 2 Then
                                         jsig = 1 - (1 - jsig) ^ (1 / (df2 - 1))
                                     End If
-                                    x.SignificanceMatrix(i, j) = jsig
+                                    x.PairMatrix(i, j) = jsig
                                 Else
-                                    jsig = x.SignificanceMatrix(j, i)
+                                    jsig = x.PairMatrix(j, i)
                                 End If
 
 
@@ -79,9 +79,9 @@ Partial Module EigenSolver
                             df2 = Abs(i - j) + 1
                             If x.StandardError > 0 Then
                                 dfr = Abs((x.GroupMeans(x.GroupOrder(i)) - x.GroupMeans(x.GroupOrder(j))) / x.StandardError)
-                                ' CriticalRanges is indexed by span, so it needs entries from 2 up
+                                ' RangeValues is indexed by span, so it needs entries from 2 up
                                 ' to GroupCount.
-                                If dfr > x.CriticalRanges(df2) Then
+                                If dfr > x.RangeValues(df2) Then
                                     uncorr = 1
                                 Else
                                     uncorr = 0
@@ -98,7 +98,7 @@ Partial Module EigenSolver
                                 ' The error term is sqrt(MSE / 2 * (1/ni + 1/nj)); MSE = 8 with ni
                                 ' = nj = 4 gives sqrt(2).
                                 dfr = Abs((x.GroupMeans(x.GroupOrder(i)) - x.GroupMeans(x.GroupOrder(j))) / (Sqrt(x.MeanSquareError / 2 * (1 / (x.GroupCounts(x.GroupOrder(i))) + 1 / (x.GroupCounts(x.GroupOrder(j)))))))
-                                If dfr > x.CriticalValue Then
+                                If dfr > x.TValue Then
                                     uncorr = 1
                                 Else
                                     uncorr = 0
@@ -112,7 +112,7 @@ Partial Module EigenSolver
                             If x.MeanSquareError > 0 And x.GroupCounts(x.GroupOrder(i)) > 0 And x.GroupCounts(x.GroupOrder(j)) > 0 Then
                                 dfr = (x.GroupMeans(x.GroupOrder(i)) - x.GroupMeans(x.GroupOrder(j))) / Sqrt(x.MeanSquareError * (1 / x.GroupCounts(x.GroupOrder(i)) + 1 / x.GroupCounts(x.GroupOrder(j))))
 
-                                If Abs(dfr) > x.CriticalValue Then
+                                If Abs(dfr) > x.TValue Then
                                     uncorr = 1
                                 Else
                                     uncorr = 0
@@ -129,7 +129,7 @@ Partial Module EigenSolver
                                 dfr = (x.GroupMeans(x.GroupOrder(j)) - x.GroupMeans(x.GroupOrder(i))) / Sqrt(x.MeanSquareError * (1 / x.GroupCounts(x.GroupOrder(i)) + 1 / x.GroupCounts(x.GroupOrder(j))))
                                 ' Flags only when group j is below group i by more than the
                                 ' one-sided critical value.
-                                If dfr < -x.OneSidedCritical(x.GroupOrder(i)) Then
+                                If dfr < -x.TwoSidedValues(x.GroupOrder(i)) Then
                                     uncorr = 1
                                 Else
                                     uncorr = 0
@@ -142,7 +142,7 @@ Partial Module EigenSolver
                         Case 21
                             If x.MeanSquareError > 0 And x.GroupCounts(x.GroupOrder(i)) > 0 And x.GroupCounts(x.GroupOrder(j)) > 0 Then
                                 dfr = (x.GroupMeans(x.GroupOrder(j)) - x.GroupMeans(x.GroupOrder(i))) / Sqrt(x.MeanSquareError * (1 / x.GroupCounts(x.GroupOrder(i)) + 1 / x.GroupCounts(x.GroupOrder(j))))
-                                If Abs(dfr) > x.TwoSidedCritical(x.GroupOrder(i)) Then
+                                If Abs(dfr) > x.OneSidedValues(x.GroupOrder(i)) Then
                                     uncorr = 1
                                 Else
                                     uncorr = 0
@@ -157,7 +157,7 @@ Partial Module EigenSolver
                                 dfr = (x.GroupMeans(x.GroupOrder(j)) - x.GroupMeans(x.GroupOrder(i))) / Sqrt(x.MeanSquareError * (1 / x.GroupCounts(x.GroupOrder(i)) + 1 / x.GroupCounts(x.GroupOrder(j))))
                                 ' Flags only when group j is above group i by more than the
                                 ' one-sided critical value.
-                                If dfr > x.OneSidedCritical(x.GroupOrder(i)) Then
+                                If dfr > x.TwoSidedValues(x.GroupOrder(i)) Then
                                     uncorr = 1
                                 Else
                                     uncorr = 0

@@ -43,7 +43,7 @@ Partial Module EigenSolver
                                 ' With a critical value of 2.1 and DIF 3, the limits are 0.9 and
                                 ' 5.1.
                                 x = Math.Sqrt(cell.MeanSquareError * (1 / cell.GroupCounts(i2) + 1 / cell.GroupCounts(i)))
-                                x = x * Math.Abs(cell.CriticalValues(i))
+                                x = x * Math.Abs(cell.OneSidedValues(i))
                                 y = DIF - x
                                 z = DIF + x
 
@@ -93,7 +93,7 @@ Partial Module EigenSolver
                             Dim DIF As Double = cell.GroupMeans(i) - cell.GroupMeans(j)
                             If cell.MeanSquareError > 0 Then
                                 Dim x As Double = Math.Sqrt(cell.MeanSquareError * (1 / cell.GroupCounts(j) + 1 / cell.GroupCounts(i)))
-                                h = DIF + x * Math.Abs(cell.LsdValues(i))
+                                h = DIF + x * Math.Abs(cell.TwoSidedValues(i))
                                 If h < p(i) Then p(i) = h
                                 If p(i) < 0 Then p(i) = 0
                             Else
@@ -131,7 +131,7 @@ Partial Module EigenSolver
                                 ' zzzb starts at 0 and only moves down.
                                 If p(j) > 0 Then
                                     Dim x As Double = Math.Sqrt(cell.MeanSquareError * (1 / cell.GroupCounts(j) + 1 / cell.GroupCounts(i)))
-                                    zzza = DIF - x * Math.Abs(cell.LsdValues(j))
+                                    zzza = DIF - x * Math.Abs(cell.TwoSidedValues(j))
                                     If zzzb > zzza Then zzzb = zzza
                                     If zzzb > 0 Then zzzb = 0
                                 End If
@@ -150,7 +150,7 @@ Partial Module EigenSolver
                     s(6) = ValueFormatter.FormatValue(p(i), cell.MeanFormat)
                     ' The LSD value is shown as an absolute value with its own format rather than
                     ' MeanFormat.
-                    s(7) = ValueFormatter.FormatValue(Math.Abs(cell.LsdValues(i)), StringTable.GetString(339757))
+                    s(7) = ValueFormatter.FormatValue(Math.Abs(cell.TwoSidedValues(i)), StringTable.GetString(339757))
 
                     If Len(s(1)) <= cell.LabelWidth Then
                         Call ReportPrinter.WriteRow(s(1), 0, s(2), cell.ColumnAlign, s(3), cell.ColumnAlign, s(4), cell.ColumnAlign, s(5), cell.ColumnAlign, s(6), cell.ColumnAlign, s(7), 0, report)
@@ -211,7 +211,7 @@ Partial Module EigenSolver
                                 x = Math.Sqrt(cell.MeanSquareError * (1 / cell.GroupCounts(i2) + 1 / cell.GroupCounts(i)))
                                 ' Unlike type 23, one critical value serves every pair, and the
                                 ' half-width is also divided by ContrastDivisor.
-                                x = x * Math.Abs(cell.CriticalValue) / ReportSettings.ContrastDivisor
+                                x = x * Math.Abs(cell.TValue) / ReportSettings.ContrastDivisor
                                 y = DIF - x
                                 z = DIF + x
                                 ' q uses MSE/2 in place of MSE. With MSE 4, counts 8 and 8, and

@@ -137,6 +137,7 @@ Partial Module EigenSolver
 			Next J
 			' Abs keeps Math.Sqrt from returning NaN if the product is negative.
 			StdErr = Math.Sqrt(Math.Abs(Stats.MeanSquareError * SumSq))
+			Stats.ReferenceValue = StdErr
 			DF = Stats.ErrorDF
 			' The two-sided limit puts half of Alpha in each tail; an Alpha of 0.05 uses 0.025.
 			HalfAlpha = Stats.Alpha / 2

@@ -82,7 +82,7 @@ Partial Module EigenSolver
 
         Select Case d.Norm
             Case 3, 4, 5, 6, 7, 20, 21, 22
-                bemerk += StringTable.GetString(1161493) & ValueFormatter.FormatValue(d.ReferenceValue, StringTable.GetString(562005))
+                bemerk += StringTable.GetString(1161493) & ValueFormatter.FormatValue(d.TValue, StringTable.GetString(562005))
         End Select
 
         ReportPrinter.WriteCells(bemerk, 0, e)
@@ -92,21 +92,21 @@ Partial Module EigenSolver
         ' 24) skip it, and the column tests further down use the same split.
         If d.Norm >= 8 And d.Norm < 20 Then
             ReportPrinter.WriteCells(bemerk, 0, e)
-            bemerk = StringTable.GetString(1162305) & Format(CSng(d.MeanValue), "")
+            bemerk = StringTable.GetString(1162305) & Format(CSng(d.ContrastValue), "")
             bemerk += StringTable.GetString(1162340) & ValueFormatter.FormatValue(d.ReferenceValue, StringTable.GetString(562005))
-            bemerk += StringTable.GetString(1162363) & ValueFormatter.FormatValue(d.SafetyValue, StringTable.GetString(892355))
+            bemerk += StringTable.GetString(1162363) & ValueFormatter.FormatValue(d.ProbLevel, StringTable.GetString(892355))
 
             ' A zero ReferenceValue gives a ratio of 0 instead of a division by zero. Otherwise,
-            ' for example, MeanValue -3 and ReferenceValue 12 give x = 0.25.
+            ' for example, ContrastValue -3 and ReferenceValue 12 give x = 0.25.
             If d.ReferenceValue <> 0.0# Then
-                x = CSng(Math.Abs(d.MeanValue / d.ReferenceValue))
+                x = CSng(Math.Abs(d.ContrastValue / d.ReferenceValue))
             Else
                 x = 0.0
             End If
 
-            ' Only a SafetyValue strictly below LimitValue selects the first text. Equality
+            ' Only a ProbLevel strictly below LimitValue selects the first text. Equality
             ' selects the second.
-            If d.SafetyValue < d.LimitValue Then
+            If d.ProbLevel < d.LimitValue Then
                 tstring = StringTable.GetString(800326)
             Else
                 tstring = StringTable.GetString(1162388)
@@ -118,7 +118,7 @@ Partial Module EigenSolver
             ReportPrinter.WriteCells(bemerk, 0, e)
 
             bemerk = StringTable.GetString(1162445) & Format(x, "")
-            bemerk += StringTable.GetString(1162492) & CStr(CSng(d.VerticalReference)) & StringTable.GetString(920361) & CStr(CSng(d.HorizontalReference))
+            bemerk += StringTable.GetString(1162492) & CStr(CSng(d.LowerLimit)) & StringTable.GetString(920361) & CStr(CSng(d.UpperLimit))
             ReportPrinter.WriteCells(bemerk, 0, e)
         End If
 
