@@ -126,10 +126,10 @@ Partial Friend NotInheritable Class ChartBuilder4
 							If NoteText > "" Then
 								ColumnNames(QcParams.obscount) = NoteText
 							Else
-								ColumnNames(QcParams.obscount) = Format(LastIndex, FormatStrings.RowNumber)
+								ColumnNames(QcParams.obscount) = Format(LastIndex, "")
 							End If
 						Else
-							ColumnNames(QcParams.obscount) = Format(LastIndex, FormatStrings.RowNumber)
+							ColumnNames(QcParams.obscount) = Format(LastIndex, "")
 						End If
 						If QcParams.PointLabelVar > 0 Then
 							NoteText = CStr(PlotValues(QcParams.PointLabelVar))

@@ -59,7 +59,7 @@ Partial Friend NotInheritable Class ChartCalculator2
                     ' Yielding every 100 rows keeps the form responsive during long reads.
                     If (ColorIndex Mod 100 = 0) Then ProgressReporter.DoEvents2()
                     If (FilterEngine.IsRowAllowed(ColorIndex)) Then
-                        IsEnabled = GroupByVariables(ColorIndex)
+                        IsEnabled = ControlChartRules.KeepsRow(ColorIndex, Parameters)
                         If (IsEnabled) Then
                             CellWriter.ReadRecord(ColorIndex, GroupCount, Values, Rows, SortOrder)
                             ' Missing values in the label or point-label columns are discounted,

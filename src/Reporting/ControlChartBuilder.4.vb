@@ -323,7 +323,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
 				End If
 				' Only rows passing the filter and CheckRow become observations.
 				If FilterEngine.IsRowAllowed(RowIndex) Then
-					IsValidRow = CheckRow(RowIndex)
+					IsValidRow = ControlChartRules.KeepsRow(RowIndex, Parameters)
 					If IsValidRow Then
 						CellWriter.ReadRecord(RowIndex, _labelVarIndex, _valueEntries, _pendingValues, _pageNumber)
 						' The label and point-label fields are not measurements, so their missing

@@ -129,7 +129,7 @@ Namespace Reporting
                End If
                ' Every subgroup pass scans all rows, so the work is subgroups × rows.
                If (CurrentSubgroup = Math.Abs(XbarTypes(_chartIndex).Segment)) Then
-                  Call CheckRunsR(CurrentSubgroup, _chartIndex, ColumnIndex, Parameters, _centerLineTable, Scales, CenterFactors, BottomValues, XbarTypes, _edgeIndices, _panel)
+                  Call ControlChartRules.ApplyChartRules(CurrentSubgroup, _chartIndex, ColumnIndex, Parameters, _centerLineTable, Scales, CenterFactors, BottomValues, XbarTypes, _edgeIndices, _panel)
                   For _rowCount = 1 To _sectionTypeCount
                      ' The first test that fired sets the flag, so the lowest-numbered test wins.
                      If (_edgeIndices(_rowCount) <> 0) Then

@@ -318,7 +318,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
                     NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & [Option])
                 End If
                 If FilterEngine.IsRowAllowed([Option]) Then
-                    IsActive = CheckIfNCs([Option])
+                    IsActive = ControlChartRules.KeepsRow([Option], _chartParams)
                     If IsActive Then
                         CellWriter.ReadRecord([Option], _labelVarIndex, ValueEntries, Results, MinColumns)
                         ' Missing label and point-label cells are read with the record and counted
