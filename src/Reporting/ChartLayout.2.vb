@@ -87,9 +87,9 @@ Partial Friend NotInheritable Class ChartLayout
             CollectFixedIndices() '**** Error check
             If Len(_errorMessage) > 0 Then GoTo CUSTOM_ERR
 
-            TableBuilder.BuildLabelTable(_options.NObs, _
+            TableBuilder.BuildLabelTable(_options.FactorCount, _
                Levels, _
-               _options.SumTerm, _
+               _options.TermCount, _
                Repeats, _
                Matrix, _
                LabelTable, _
