@@ -654,10 +654,6 @@ Partial Friend NotInheritable Class SectionVariable
         Dim Kappa As Double
         Dim LowerCount As Integer
         Dim MaxN As Double
-        Dim N11 As Double
-        Dim N12 As Double
-        Dim N21 As Double
-        Dim N22 As Double
         Dim nn As Double
         Dim NumDiff As Integer
         Dim Psi As Integer
@@ -665,10 +661,6 @@ Partial Friend NotInheritable Class SectionVariable
         Dim Row2Total As Double
         Dim Total As Double
         Dim UpperCount As Integer
-        Dim vSampleFreq1 As Double
-        Dim vSampleFreq2 As Double
-        Dim vSampleProp1 As Double
-        Dim vSampleProp2 As Double
     End Structure
 
     ''' <summary>
@@ -1393,9 +1385,17 @@ Partial Friend NotInheritable Class SectionVariable
     End Class
 
     ''' <summary>
-    ''' One cell of the correlation test grid. Only the test routines read or write it.
+    ''' One cell of the ROC curves' test grid (CrossProducts.ComputeTests): a curve's area (index 0)
+    ''' and partial area (index 1) with their standard errors, its standardized partial area and
+    ''' binormal fit; or the difference of two curves' areas.
     ''' </summary>
     Public Class GridCell
+        Public Estimate(1) As Double
+        Public StdError(1) As Double
+        Public Standardized As Double
+        Public A As Double
+        Public B As Double
+        Public Binormal(1) As Double
     End Class
 
 End Class
