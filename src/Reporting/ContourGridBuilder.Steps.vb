@@ -43,18 +43,18 @@ Partial Friend NotInheritable Class ContourGridBuilder
     End Sub
 
     ''' <summary>
-    ''' The highest powers of the first and second factor that a cross-product choice allows:
-    ''' 1 (1, 1), 2 (1, 2), 3 (2, 1), 4 (1, 3), 5 (3, 1), 6 (2, 2), 7 (2, 3), 8 (3, 2), 9 (3, 3);
-    ''' any other code allows none.
+    ''' The highest powers of the first and second factor that a cross-product choice allows,
+    ''' numbered in the order BuildHints lists the terms: 1 (1, 1), 2 (1, 2), 3 (2, 1), 4 (2, 2),
+    ''' 5 (1, 3), 6 (3, 1), 7 (2, 3), 8 (3, 2), 9 (3, 3); any other code allows none.
     ''' </summary>
     Private Sub MapSectionIndex(ByVal code As Integer, ByRef firstPower As Integer, ByRef secondPower As Integer)
         Select Case code
             Case 1 : firstPower = 1 : secondPower = 1
             Case 2 : firstPower = 1 : secondPower = 2
             Case 3 : firstPower = 2 : secondPower = 1
-            Case 4 : firstPower = 1 : secondPower = 3
-            Case 5 : firstPower = 3 : secondPower = 1
-            Case 6 : firstPower = 2 : secondPower = 2
+            Case 4 : firstPower = 2 : secondPower = 2
+            Case 5 : firstPower = 1 : secondPower = 3
+            Case 6 : firstPower = 3 : secondPower = 1
             Case 7 : firstPower = 2 : secondPower = 3
             Case 8 : firstPower = 3 : secondPower = 2
             Case 9 : firstPower = 3 : secondPower = 3

@@ -1,24 +1,33 @@
 Namespace Reporting
 Partial Friend NotInheritable Class CorrelationCalculator
 
-    ''' <summary>The rulers the report's sections use (slots 1 to 11).</summary>
-    Private Sub SetupVariables()
-        ReportPrinter.SetStandardRulers(Rulers, 11)
+    ''' <summary>A panel entry read as a bounded number (AnalysisHelpers.ReadBoundedValue).</summary>
+    Private Sub ValidateValue(ByVal entry As Object, ByVal includeMinimum As Integer, ByVal includeMaximum As Integer, ByVal minimum As Double, ByVal maximum As Double, ByRef value As Double, ByRef errorCount As Integer)
+        AnalysisHelpers.ReadBoundedValue(entry, includeMinimum, includeMaximum, minimum, maximum, value, errorCount)
     End Sub
 
-    ''' <summary>One ROC plot per stratum, a curve for each of the paired tests (RocPlot), counted in SelectedIndex for the picture section.</summary>
+    ''' <summary>
+    ''' The variables BuildReport read, under the names ComputeCorrelations reads them: the
+    ''' condition variable (cell 1) is the type variable, the criteria (cell 3) the set, the
+    ''' partial variable the strata and cell 6 the weight.
+    ''' </summary>
+    Private Sub SetupVariables()
+        With DefaultPointStyle
+            .VarCount = .FactorCount
+            .InputVars = .AllFactors
+            .TypeVar = .FirstVariableIndex
+            .FirstVar = .SecondVariableIndex
+            .SetSize = .VariableCount
+            .DataVars = .VariableFactors
+            .StrataVar = .PartialIndex
+            .StrataVars = .PartialFactors
+            .WeightVar = .FrequencyIndex
+        End With
+    End Sub
+
+    ''' <summary>The ROC curves' plot, which the picture section after the report places.</summary>
     Private Sub WriteDataReport()
-        Dim counts(DefaultPointStyle.SetSize) As Integer, names(DefaultPointStyle.SetSize) As String
-        Dim fpr(DefaultPointStyle.SetSize)() As Double, tpr(DefaultPointStyle.SetSize)() As Double
-        For stratum As Integer = 1 To DefaultPointStyle.StrataCount
-            For test As Integer = 1 To DefaultPointStyle.SetSize
-                With Axes(stratum).Cells(test)
-                    names(test) = .Label
-                    counts(test) = RocPlot.CurvePoints(.CountA, .ValuesA, .WeightsA, .CountB, .ValuesB, .WeightsB, fpr(test), tpr(test))
-                End With
-            Next test
-            RocPlot.WriteCurves(DefaultPointStyle.SetSize, names, counts, fpr, tpr, If(DefaultPointStyle.StrataCount > 1, "ROC: " & DefaultPointStyle.StrataLabels(stratum), "ROC"), SelectedIndex, ColumnNames)
-        Next stratum
+        CrossProducts.WriteCurvePlot(DefaultPointStyle, Axes, GridCells, SelectedIndex, ColumnNames)
     End Sub
 
     ''' <summary>Closes the report's sections.</summary>

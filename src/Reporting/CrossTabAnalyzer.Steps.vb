@@ -1,24 +1,28 @@
 Namespace Reporting
 Partial Friend NotInheritable Class CrossTabAnalyzer
 
-    ''' <summary>The rulers the report's sections use (slots 1 to 11).</summary>
+    ''' <summary>
+    ''' The variables BuildPanelReport read, under the names ComputeTables reads them: the
+    ''' condition variable (cell 1) is the group variable, the criterion (cell 3) the response, the
+    ''' variable of the independent groups (cell 5) the break variable and cell 6 the frequency.
+    ''' </summary>
     Private Sub InitializeTables()
-        ReportPrinter.SetStandardRulers(_rulers, 11)
+        With _lineStyle
+            .VarCount = .FactorCount
+            .Variables = .AllFactors
+            .GroupVarIndex = .XIndex
+            .FirstResponse = .GroupIndex
+            .ResponseCount = .GroupCount
+            .Responses = .GroupFactors
+            .BreakVarIndex = .WeightIndex
+            .BreakVars = .WeightFactors
+            .FreqVarIndex = .LabelIndex
+        End With
     End Sub
 
-    ''' <summary>One ROC plot per group of the break variable, a curve for each test (RocPlot), counted in _colorIndex for the picture section.</summary>
+    ''' <summary>The ROC curves' plot, which the picture section after the report places.</summary>
     Private Sub DrawPlots()
-        Dim counts(_lineStyle.ResponseCount) As Integer, names(_lineStyle.ResponseCount) As String
-        Dim fpr(_lineStyle.ResponseCount)() As Double, tpr(_lineStyle.ResponseCount)() As Double
-        For group As Integer = 1 To _lineStyle.GroupCount
-            For response As Integer = 1 To _lineStyle.ResponseCount
-                With _rulerItems(group).Records(response)
-                    names(response) = .Title
-                    counts(response) = RocPlot.CurvePoints(.CountX, .ValuesX, .FreqsX, .CountY, .ValuesY, .FreqsY, fpr(response), tpr(response))
-                End With
-            Next response
-            RocPlot.WriteCurves(_lineStyle.ResponseCount, names, counts, fpr, tpr, If(_lineStyle.BreakVarIndex > 0, "ROC: " & _lineStyle.GroupLabels(group), "ROC"), _colorIndex, _columnHeaders)
-        Next group
+        CrossProducts.WriteCurvePlot(_lineStyle, _rulerItems, _gridCells, _colorIndex, _columnHeaders)
     End Sub
 
     ''' <summary>Closes the report's sections.</summary>
