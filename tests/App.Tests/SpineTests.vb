@@ -19,6 +19,7 @@ Public Class SpineTests
         main.Show()
         ' Pearson's r of (1, 2, 3, 4) and (2, 1, 4, 3): 3 / sqrt(5 * 5) = 0.6.
         Dim data(,) As String = {{"1", "2"}, {"2", "1"}, {"3", "4"}, {"4", "3"}}
+        main.DataSheet.ClearRange(-1, -1, -1, -1, False)
         For row As Integer = 0 To 3
             main.DataSheet.SetText(row, 0, data(row, 0))
             main.DataSheet.SetText(row, 1, data(row, 1))
