@@ -389,14 +389,16 @@ Partial Public Module Enums
     End Enum
 
     ''' <summary>
-    ''' How the data of a box or error bar chart are given. The procedure panel stores 4 for summary
-    ''' input, 5 for means and 6 and 7 for the two kinds of differences.
+    ''' How the data of a box or error bar chart are given: 0 the values themselves. The procedure
+    ''' panel stores 4 for summary input, 5 for means and 6 and 7 for the two kinds of differences:
+    ''' one value of each group with its own limits (by YErrorInputType), the high-low input the
+    ''' box plot draws from those rows alone.
     ''' </summary>
     Public Enum _ProcDataInputType
-        HiLoBoxY = 0
-        HiLoBoxX = 1
-        HiLoBaseBoxY = 2
-        HiLoBaseBoxX = 3
+        HiLoBoxY = 4
+        HiLoBoxX = 5
+        HiLoBaseBoxY = 6
+        HiLoBaseBoxX = 7
         Summary = 4
         MeansPlot = 5
         DiffsPlot = 6
@@ -444,16 +446,17 @@ Partial Public Module Enums
     End Enum
 
     ''' <summary>
-    ''' How error bar sizes are given. The two sets of names are read from the same setting, so each
-    ''' name of the second set has the value of its match in the first. Most procedures store 1.
+    ''' How error bar sizes are given: 0 none, 1 a delta either side (the standard error), 2 the
+    ''' lower and upper bounds (the confidence limits). The two sets of names are read from the
+    ''' same setting, so each name of the second set has the value of its match in the first.
     ''' </summary>
     Public Enum _UserErrorInputType
-        None = 1
-        Delta = 2
-        Bounds = 3
-        NoError = 1
-        ConstantError = 2
-        AbsoluteError = 3
+        None = 0
+        Delta = 1
+        Bounds = 2
+        NoError = 0
+        ConstantError = 1
+        AbsoluteError = 2
     End Enum
 
     ''' <summary>
@@ -519,14 +522,17 @@ Partial Public Module Enums
     End Enum
 
     ''' <summary>
-    ''' One segment of a percentile plot: whether it is drawn, its upper percentile, the percentile of
-    ''' the next drawn segment below it, the quantiles of both per group and its fill.
+    ''' One segment of a percentile plot: whether it is drawn, its share of the plot's width and its
+    ''' shape, its upper percentile, the percentile of the next drawn segment below it, the
+    ''' quantiles of both per group and its fill.
     ''' </summary>
     <Serializable()> Friend Structure PTileSegmentStructure
         Dim Active As Integer
         Dim FillGroups As Reporting.ScatterPlots.FillGroupsStructure
         Dim LowerBoundary As Double
         Dim LowerQ() As Double
+        Dim PercentWidth As Integer
+        Dim Shape As _PtileSegType
         Dim UpperBoundary As Double
         Dim UpperQ() As Double
     End Structure

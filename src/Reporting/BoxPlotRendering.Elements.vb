@@ -30,6 +30,7 @@ Partial Module BoxPlotRendering
             Catch ex As Exception When TypeOf ex Is InvalidOperationException OrElse TypeOf ex Is InvalidCastException
                 ' A shorter or damaged string sets the fields read before it ends.
             End Try
+            Defaults_BoxOrder()
         End Sub
 
         Friend Sub initInStructure(ByVal formType As Integer, ByVal inputType As _ProcDataInputType, ByVal inString As String)
@@ -88,8 +89,11 @@ Partial Module BoxPlotRendering
                     For s As Integer = 1 To bp.PTile.NumSegments
                         With bp.PTile.Seg(s)
                             If .Active <> 1 OrElse .UpperQ Is Nothing OrElse group >= .UpperQ.Length Then Continue For
-                            FillBetween(bp, x1, x2, .LowerQ(group), .UpperQ(group), .FillGroups, group, g)
-                            FrameBetween(bp, x1, x2, .LowerQ(group), .UpperQ(group), bp.PTile.OutLine.Line, group, g)
+                            Dim shape() As PointF = SegmentShape(bp, .Shape, center, (x2 - x1) * If(.PercentWidth > 0, .PercentWidth, 100) / 200.0F, .LowerQ(group), .UpperQ(group))
+                            Using brush As Brush = FillBrush(.FillGroups, group, RectangleF.Empty), pen As Pen = LinePenOf(bp.PTile.OutLine.Line, group)
+                                g.FillPolygon(brush, shape)
+                                g.DrawPolygon(pen, shape)
+                            End Using
                         End With
                     Next
                 Case 11
@@ -247,6 +251,25 @@ Partial Module BoxPlotRendering
         Dim start As Integer = CInt((position - 0.5) * axis.Slope + axis.Intercept), finish As Integer = CInt((position + 0.5) * axis.Slope + axis.Intercept)
         ComputeGroupBarPositions(start, finish, bp.OverlaySubgroups, If(bp.NumFactors = 2, bp.BD.NumGrp2s, 1), SubgroupOf(bp, group), If(percent > 0, percent, 100), bp.GapSubgroup, x1, x2, center)
     End Sub
+
+    ''' <summary>
+    ''' The outline of a percentile plot segment from value low to high, half as wide as given
+    ''' either side of center: a rectangle, a triangle pointing up or down, a trapezoid narrowing
+    ''' up or down to half its width, or a diamond widest halfway.
+    ''' </summary>
+    Private Function SegmentShape(ByVal bp As BoxPlotStructure, ByVal shape As _PtileSegType, ByVal center As Single, ByVal half As Single, ByVal low As Double, ByVal high As Double) As PointF()
+        Dim top As Single = half, bottom As Single = half
+        Select Case shape
+            Case _PtileSegType.TriangleUp : top = 0
+            Case _PtileSegType.TriangleDown : bottom = 0
+            Case _PtileSegType.TrapezoidUp : top = half / 2
+            Case _PtileSegType.TrapezoidDown : bottom = half / 2
+            Case _PtileSegType.Diamond
+                Dim middle As Double = (low + high) / 2
+                Return {BoxPoint(bp, center, low), BoxPoint(bp, center + half, middle), BoxPoint(bp, center, high), BoxPoint(bp, center - half, middle)}
+        End Select
+        Return {BoxPoint(bp, center - bottom, low), BoxPoint(bp, center + bottom, low), BoxPoint(bp, center + top, high), BoxPoint(bp, center - top, high)}
+    End Function
 
     ''' <summary>The point at a place across the group axis and a value on the value axis.</summary>
     Private Function BoxPoint(ByVal bp As BoxPlotStructure, ByVal across As Single, ByVal value As Double) As PointF

@@ -313,6 +313,10 @@ Module MathHelper
         Swap(first, second)
     End Sub
 
+    Sub SwitchNum(ByRef first As Integer, ByRef second As Integer)
+        Swap(first, second)
+    End Sub
+
     Sub SwapDoubles(ByRef first As Double, ByRef second As Double)
         SwapElements(first, second)
     End Sub
