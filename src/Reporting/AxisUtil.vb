@@ -114,11 +114,8 @@ Module AxisUtil
         SyncAxes(first, second)
     End Sub
 
-    ''' <summary>Exchanges the settings of two axis slots.</summary>
     Sub Swap(ByRef first As ScatterPlots.AxisParmsType, ByRef second As ScatterPlots.AxisParmsType)
-        Dim held As ScatterPlots.AxisParmsType = first
-        first = second
-        second = held
+        SyncAxes(first, second)
     End Sub
 
     ''' <summary>True when value lies between the two bounds, in either order.</summary>

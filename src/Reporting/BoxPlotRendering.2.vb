@@ -162,8 +162,8 @@ Partial Module BoxPlotRendering
 
                 Call HistogramDefinitions.InitializeHP(bp.HP)
 
-                ' These swaps exchange the group and numeric axis slots chosen by the orientation,
-                ' so they must run after the Meta slot assignments above.
+                ' These pair each group axis with the numeric axis it crosses (the slots chosen by
+                ' the orientation), so they must run after the Meta slot assignments above.
                 Call AxisUtil.Swap(bp.Axis(bp.Meta.HiGrp), bp.Axis(bp.Meta.LoNum))
                 Call AxisUtil.Swap(bp.Axis(bp.Meta.LoGrp), bp.Axis(bp.Meta.HiNum))
 

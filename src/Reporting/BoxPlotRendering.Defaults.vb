@@ -126,6 +126,8 @@ Partial Module BoxPlotRendering
 
 #Region "Starting values"
 
+    Private Const Missing As Double = -1.7E+308
+
     ''' <summary>The first value with one factor, the second with more (with their subgroups).</summary>
     Private Function RemoveSubgroupDimension(Of T)(ByVal numFactors As Integer, ByVal oneFactor As T, ByVal moreFactors As T) As T
         Return If(numFactors = 1, oneFactor, moreFactors)
@@ -154,11 +156,19 @@ Partial Module BoxPlotRendering
         seg.FillGroups.Defaults(_ObjectNumType.Group, source, fillColor, 0)
     End Sub
 
-    ''' <summary>Axes 0 to count, each readied for its slot (0 left, 1 right, 2 top, 3 bottom).</summary>
+    ''' <summary>
+    ''' Axes 0 to count, each readied for its slot (0 left, 1 right, 2 top, 3 bottom), with no
+    ''' limits of the user's (plot limits, lines or reference points).
+    ''' </summary>
     Private Sub ReDim_OrientationAxes(ByVal count As Integer, ByRef axes() As ScatterPlots.AxisParmsType)
         ReDim axes(count)
         For slot As Integer = 0 To count
             AxisDrawer.InitializeAxis(slot, axes(slot))
+            With axes(slot).Ref
+                .MinPlot = Missing : .MaxPlot = Missing
+                .MinLine = Missing : .MaxLine = Missing
+                .MinRefPt = Missing : .MaxRefPt = Missing
+            End With
         Next
     End Sub
 
@@ -240,8 +250,9 @@ Partial Module BoxPlotRendering
     End Sub
 
     ''' <summary>
-    ''' The density traces: filled and framed, the width of the group, on 100 points with the
-    ''' bandwidth from the interquartile range (10 % of the range when chosen).
+    ''' The density traces: outlined (so a box drawn with them shows through), the width of the
+    ''' group, on 100 points with the bandwidth from the interquartile range (10 % of the range
+    ''' when chosen).
     ''' </summary>
     Private Sub Defaults_DensityPlotParameter(ByVal numFactors As Integer, ByRef density As DensityParmsStructure)
         Dim source As _ObjectFormatSource = RemoveSubgroupDimension(numFactors, _ObjectFormatSource.SingleBase, _ObjectFormatSource.Group)
@@ -255,7 +266,7 @@ Partial Module BoxPlotRendering
             .Shape = 0
             .PercentWidth = 100
             .ShowDensity = 0
-            .ShowFill = 1
+            .ShowFill = 0
             .ShowBorder = 1
             Lines_SetLineBox1(_LineDirection.Diagonal, source, Color.Black, .Border)
             .Fill.Defaults(_ObjectNumType.Group, source, Color.LightBlue, 0)
@@ -417,17 +428,16 @@ Partial Module BoxPlotRendering
     End Sub
 
     ''' <summary>
-    ''' On the first drawing of a procedure's plot of summaries, means or differences, its error
-    ''' bars show the limits the input gives: with none, no bar line or crossbar and no error label.
+    ''' A plot of the summaries, means or differences of real data (Page2Init) whose input gives
+    ''' no limits has no error bar line or crossbar to draw, and no error label.
     ''' </summary>
     Private Sub DetermineDiffsAxis(ByVal inputType As _ProcDataInputType, ByVal errorType As _UserErrorInputType, ByRef errBar As ErrorBarStructure, ByVal initType As Integer, ByRef labels As ScatterPlots.LabelSubstitutesType)
-        If initType <> _GraphicsInitType.Page2Init Then Exit Sub
+        If initType <> _GraphicsInitType.Page2Init OrElse errorType <> _UserErrorInputType.None Then Exit Sub
         Select Case inputType
             Case _ProcDataInputType.Summary, _ProcDataInputType.MeansPlot, _ProcDataInputType.DiffsPlot, _ProcDataInputType.DiffsPlot1
-                Dim limits As Integer = If(errorType = _UserErrorInputType.None, 0, 1)
-                errBar.ShowLine = limits
-                errBar.ShowCrossBar = limits
-                If limits = 0 Then labels.YErr = ""
+                errBar.ShowLine = 0
+                errBar.ShowCrossBar = 0
+                labels.YErr = ""
         End Select
     End Sub
 

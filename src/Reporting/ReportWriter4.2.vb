@@ -150,6 +150,7 @@ Partial Module ReportWriter4
         box.SPL.PlotSubType = formOption
         box.SPL.EditInteractive = editInteractive
         box.InString = inString
+        box.SPL.GraphicsInitType = FENBEFEN.Enums._GraphicsInitType.Page2Init
         If showWindow AndAlso editInteractive <> 0 AndAlso Not ReportSettings.IsBatchMode Then
             Dim window As FENBEFEN.BoxPlotFrm = AppContext.ActiveDocument.GetBoxPlotForm()
             window.Temp = CType(box.Clone, BoxPlotRendering.BoxPlotInStructure)
@@ -164,7 +165,7 @@ Partial Module ReportWriter4
             window.Dispose()
         End If
         Dim plot As BoxPlotRendering.BoxPlotStructure
-        plot.Initialize(formType, box.SPL.ProcDataInputType)
+        plot.PreparePlot(formType, box.SPL.ProcDataInputType, inString)
         BoxPlotRendering.DrawBoxPlot(box, plot, New System.ComponentModel.BackgroundWorker)
     End Sub
 

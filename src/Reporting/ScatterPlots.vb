@@ -1725,8 +1725,10 @@ Partial Module ScatterPlots
             Initialize()
         End Sub
 
+        ''' <summary>Text shown (1) or not (0); shown text takes the second layout.</summary>
         Private Sub SetText(ByVal layout As Integer, ByVal value As String)
             If HortAlign Is Nothing Then Initialize()
+            Active = layout
             LayType = layout
             Text = value
         End Sub
