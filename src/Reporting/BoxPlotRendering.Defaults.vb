@@ -133,9 +133,12 @@ Partial Module BoxPlotRendering
         Return If(numFactors = 1, oneFactor, moreFactors)
     End Function
 
-    ''' <summary>A shown line of width 1 in one color, per group when formatted by group.</summary>
+    ''' <summary>
+    ''' A line of width 1 in one color, per group when formatted by group. It is left inactive: the
+    ''' legend lists a connecting line only once it is made active.
+    ''' </summary>
     Private Sub Lines_SetLineBox1(ByVal direction As _LineDirection, ByVal source As _ObjectFormatSource, ByVal lineColor As Color, ByRef line As ScatterPlots.LineType)
-        line.Active = 1
+        line.Active = 0
         line.Line.Defaults(If(source = _ObjectFormatSource.Group, _ObjectNumType.Group, _ObjectNumType.One), direction, 1, lineColor)
         line.Line.FormatSource = source
     End Sub

@@ -691,9 +691,10 @@ Partial Module ScatterPlots
                 Width.ToString
         End Function
 
-        ''' <summary>An inactive legend with a white fill, a thin black frame and no entries.</summary>
+        ''' <summary>
+        ''' A legend (active or not as set) with a white fill, a thin black frame and no entries.
+        ''' </summary>
         Friend Sub Reset()
-            Active = 0
             ShowLegend = 0
             NumEntries = 0
             NumGLab = 0 : NumSLab = 0 : NumTLab = 0 : NumVLab = 0
