@@ -87,12 +87,17 @@ Partial Module ColumnWriter
         LoadFactors(factors, first, last, count, cells)
     End Sub
 
-    ''' <summary>The position of the factor whose variable is varNo in factors, in position (0 when none).</summary>
+    ''' <summary>
+    ''' Makes factors(1) the group (break) variable varNo, its name and kind filled in, and gives
+    ''' position 1; 0 when varNo names no variable of the sheet.
+    ''' </summary>
     Sub FindGroupValue(ByRef factors() As Factors.FactorType, ByVal varNo As Integer, ByVal start As Integer, ByRef position As Integer)
         position = 0
-        For i As Integer = Math.Max(1, start) To UBound(factors)
-            If factors(i).Var.VarNo = varNo Then position = i : Exit Sub
-        Next
+        If CellWriter.ComputeLimit(0, 0, 0, varNo) = "" Then Exit Sub
+        factors(1) = New Factors.FactorType
+        factors(1).Var.VarNo = varNo
+        ResolveVariable(factors(1))
+        position = 1
     End Sub
 
     '---------------------------------------------------------------- ordering values
