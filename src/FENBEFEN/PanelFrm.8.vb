@@ -864,8 +864,8 @@ Partial Public NotInheritable Class PanelFrm
                             ChartBuilder4.BuildControlChart(ProcIdNum, ControlDefs, Me)
 
                         Case 356
-                            Dim FitReportWriter As New Reporting.FitReportWriter
-                            FitReportWriter.BuildReport(ProcIdNum, ControlDefs, Me)
+                            Dim FitReportWriter2 As New Reporting.FitReportWriter2
+                            FitReportWriter2.RenderPlots(ProcIdNum, ControlDefs, Me)
 
                         Case 361
                             Dim LP11Code As New LP11Code

@@ -698,13 +698,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 356: the class is here, its entry is not.</summary>
-    Partial Class FitReportWriter
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (FitReportWriter) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedures 427, 429, 430: the class is here, its entry is not.</summary>
     Partial Class BoxPlotDataBuilder
         Friend Sub BuildModel(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
