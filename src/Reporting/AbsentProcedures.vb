@@ -663,13 +663,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 179: the class is here, its entry is not.</summary>
-    Partial Class PlotReportBuilder
-        Friend Sub PopulateForm(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (PlotReportBuilder) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 180: the class is here, its entry is not.</summary>
     Partial Class PlotBuilder
         Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
