@@ -649,13 +649,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedures 57, 418, 419, 420: the class is here, its entry is not.</summary>
-    Partial Class ProportionIntervalCalculator
-        Friend Sub Calculate(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ProportionIntervalCalculator) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 86: the class is here, its entry is not.</summary>
     Partial Class SampleBuffer
         Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
