@@ -649,24 +649,10 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedures 57, 418, 419, 420: the class is here, its entry is not.</summary>
-    Partial Class ProportionIntervalCalculator
-        Friend Sub Calculate(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ProportionIntervalCalculator) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 86: the class is here, its entry is not.</summary>
     Partial Class SampleBuffer
         Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (SampleBuffer) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 179: the class is here, its entry is not.</summary>
-    Partial Class PlotReportBuilder
-        Friend Sub PopulateForm(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (PlotReportBuilder) is not in this build")
         End Sub
     End Class
 
@@ -695,13 +681,6 @@ Namespace Reporting
     Partial Class FrameAnalysis
         Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (FrameAnalysis) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 356: the class is here, its entry is not.</summary>
-    Partial Class FitReportWriter
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (FitReportWriter) is not in this build")
         End Sub
     End Class
 

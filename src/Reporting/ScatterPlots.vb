@@ -691,9 +691,10 @@ Partial Module ScatterPlots
                 Width.ToString
         End Function
 
-        ''' <summary>An inactive legend with a white fill, a thin black frame and no entries.</summary>
+        ''' <summary>
+        ''' A legend (active or not as set) with a white fill, a thin black frame and no entries.
+        ''' </summary>
         Friend Sub Reset()
-            Active = 0
             ShowLegend = 0
             NumEntries = 0
             NumGLab = 0 : NumSLab = 0 : NumTLab = 0 : NumVLab = 0
@@ -1725,8 +1726,10 @@ Partial Module ScatterPlots
             Initialize()
         End Sub
 
+        ''' <summary>Text shown (1) or not (0); shown text takes the second layout.</summary>
         Private Sub SetText(ByVal layout As Integer, ByVal value As String)
             If HortAlign Is Nothing Then Initialize()
+            Active = layout
             LayType = layout
             Text = value
         End Sub
