@@ -301,10 +301,11 @@ Partial Friend NotInheritable Class AnalysisState2
             logProxy(j) = If(proxy(j) > 0, Math.Log(proxy(j)) / Math.Log(2), MissingValue)
             bias(j) = (r(j) - med) / med
         Next
-        Communalities(cell) = FitRatioLine(CandidateModels(cell), n, logProxy, bias, 1 - Height / 100, MinValue)
-        Loadings(cell) = FitRatioLine(PrimaryRegressions(cell), n, s, r, FootnoteValue, FootnoteValue)
-        Eigenvalues(cell) = FitRatioLine(ReducedModels(cell), n, a, r, AlternateSignificanceThreshold, AlternateSignificanceThreshold)
-        Scores(cell) = FitRatioLine(FullModels(cell), n, proxy, r, NoteValue, NoteValue)
+        ' Each is fitted when its section is on, which reads its levels.
+        If ShowFooter <> 0 OrElse Ceiling <> 0 Then Communalities(cell) = FitRatioLine(CandidateModels(cell), n, logProxy, bias, 1 - Height / 100, MinValue)
+        If MarginFlag <> 0 Then Loadings(cell) = FitRatioLine(PrimaryRegressions(cell), n, s, r, FootnoteValue, FootnoteValue)
+        If AlignFlag <> 0 Then Eigenvalues(cell) = FitRatioLine(ReducedModels(cell), n, a, r, AlternateSignificanceThreshold, AlternateSignificanceThreshold)
+        If IndentFlag <> 0 Then Scores(cell) = FitRatioLine(FullModels(cell), n, proxy, r, NoteValue, NoteValue)
     End Sub
 
     ''' <summary>

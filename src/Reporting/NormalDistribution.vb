@@ -333,8 +333,9 @@ Module NormalDistribution
         Return Scale(t, df)
     End Function
 
-    ''' <summary>t quantile at the lower-tail probability p.</summary>
+    ''' <summary>t quantile at the lower-tail probability p; missing (-1.7E+308) without degrees of freedom.</summary>
     Function Difference(ByVal p As Double, ByVal df As Double) As Double
+        If df <= 0 Then Return -1.7E+308
         Return Dist.StudentT.InvCDF(0, 1, df, p)
     End Function
 
