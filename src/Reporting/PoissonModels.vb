@@ -619,17 +619,42 @@ Partial Friend NotInheritable Class PoissonModels
         End Property
     End Structure
 
+    ''' <summary>
+    ''' A row of the censored regression: its count (Censor, read as Freq and Frequency) and its
+    ''' status, 0 right-censored, 1 failure, 2 left- and 3 interval-censored (CensorStatus, read as
+    ''' CensorType, CensorCode and SubjectFlag).
+    ''' </summary>
     <Serializable()> Public Structure ObservationRow
         Dim Censor As Double
-        Dim CensorCode As Integer
         Dim CensorStatus As Integer
-        Dim CensorType As Integer
-        Dim Freq As Double
-        Dim Frequency As Double
         Dim Label As String
         Dim R_Orig As Integer
         Dim RowLabel As String
-        Dim SubjectFlag As Integer
+        ReadOnly Property CensorType As Integer
+            Get
+                Return CensorStatus
+            End Get
+        End Property
+        ReadOnly Property CensorCode As Integer
+            Get
+                Return CensorStatus
+            End Get
+        End Property
+        ReadOnly Property SubjectFlag As Integer
+            Get
+                Return CensorStatus
+            End Get
+        End Property
+        ReadOnly Property Freq As Double
+            Get
+                Return Censor
+            End Get
+        End Property
+        ReadOnly Property Frequency As Double
+            Get
+                Return Censor
+            End Get
+        End Property
     End Structure
 
     <Serializable()> Public Structure PairStatistics
