@@ -387,14 +387,6 @@ Module MathHelper
         Return CheckMissing(value)
     End Function
 
-    Function Sign(ByVal value As Double) As Integer
-        Return CheckMissing(value)
-    End Function
-
-    Function Abs(ByVal value As Double) As Integer
-        Return CheckMissing(value)
-    End Function
-
     Function IsOdd(ByVal value As Double) As Boolean
         Return CLng(Math.Floor(value)) Mod 2 <> 0
     End Function

@@ -35,7 +35,7 @@ Partial Friend NotInheritable Class RegressionReport4
         ' Sentinel left in the power column whenever the block below does not run.
         MaxValue = -1.7E+308
 
-        If MathHelper.Abs(_regression.FRatio) = 0 AndAlso _regression.df > 0 Then
+        If MathHelper.CheckMissing(_regression.FRatio) = 0 AndAlso _regression.df > 0 Then
             ' Critical F at level 1 - Alpha with 1 and df degrees of freedom; df must be positive
             ' for the inverse to be defined.
             TotalVariance = NormalDistribution.FInverse((1 - _regression.Alpha), 1.0#, _regression.df)

@@ -49,9 +49,9 @@ Namespace Reporting
                         _rowValues(1) = StringTable.GetString(862792)
                     Else
                         _rowValues(1) = _model.Mdl.XLab(_rowIndex)
-                        ' The statistics columns are filled only when Sign returns 0 for LastSS.
+                        ' The statistics columns are filled only when LastSS is not missing.
                         ' Otherwise the row prints its label alone.
-                        If MathHelper.Sign(_model.Mat.LastSS(_rowIndex)) = 0 Then
+                        If MathHelper.CheckMissing(_model.Mat.LastSS(_rowIndex)) = 0 Then
                             ' R-squared with this row's sum of squares taken out of the model. For
                             ' example, SSModel 80, LastSS 10 and SSTotal 100 give (80 − 10) / 100
                             ' = 0.70.
