@@ -35,7 +35,15 @@ Module ReportSettings
         Public Option_VideoYN As Integer
         ''' <summary>Non-empty for a procedure that has an input panel.</summary>
         Public PanelFile As String
-        Public PanelShowing As Integer
+        ''' <summary>InMemory as the panel's close clears it: the panel is no longer held.</summary>
+        Public Property PanelShowing As Integer
+            Get
+                Return InMemory
+            End Get
+            Set(value As Integer)
+                InMemory = value
+            End Set
+        End Property
         Public proc_abbr As String
         Public ProcName As String
         Public ProcOutlines As String
