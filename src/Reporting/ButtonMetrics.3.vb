@@ -920,7 +920,7 @@ Partial Module ButtonMetrics
                             .Index = CInt(MathHelper.ParseNumber(fields(1)))
                             .Columns = CInt(fields(4))
                             ParseValues(fields(5), .MinValue, .MaxValue)
-                            .Decimals = CInt(fields(6))
+                            .Decimals = CInt(MathHelper.ParseNumber(fields(6)))
                             SeriesBuilder.ParseIntPair(fields(7), .PosX, .PosY)
                             .Values(0) = fields(9)
                             lineNumber = lineNumber + 1

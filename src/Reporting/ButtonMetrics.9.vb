@@ -249,9 +249,9 @@ Partial Module ButtonMetrics
             ' An index of 0 or less adds no check box and leaves commands untouched.
             If index > 0 Then
                 ' The check box goes 24 units in from the button's right edge: position 100 and a
-                ' field-6 width of 60 give 136. CInt on parts(6) requires that string to convert
-                ' to an integer, or the call throws. commands must have an element at index.
-                commands(index) = BuildDefaultCheckBoxButton(CInt(parts(5)) + CInt(parts(6)) - 24)
+                ' field-6 width of 60 give 136. A width hidden in the string table reads as 0.
+                ' commands must have an element at index.
+                commands(index) = BuildDefaultCheckBoxButton(CInt(parts(5)) + CInt(Val(parts(6))) - 24)
             End If
 
             Return result
