@@ -56,6 +56,7 @@ Partial Module ButtonMetrics
 
     End Sub
 
+    ''' <summary>Keeps each field's layout values as its defaults, before a template replaces them.</summary>
     Public Sub CopyEntries( _
     ByRef d() As ReportTypes.CellRecord, _
     ByRef e As Integer)
@@ -66,7 +67,7 @@ Partial Module ButtonMetrics
         For x = 1 To e
             With d(x)
                 For y = 0 To .ValueCount
-                    .ParagraphValues(y) = .ResidualRecord(y)
+                    .Defaults(y) = .Values(y)
                 Next y
             End With
         Next x
