@@ -34,10 +34,8 @@ Module ProbPlotBuilder
         PlotWriter2.DrawScatterPlot(plotted, scored, False)
     End Sub
 
-    ''' <summary>The probability plot of the procedure panels' settings, with no settings string.</summary>
-    Sub CmdProbPlotInit(ByRef sp As ScatterPlots.SpInParmsType, ByRef data() As ScatterPlots.PlotArrayType, ByRef numPlots As Integer, ByRef fileNames() As String, ByVal editInteractive As Object, ByVal plotType As Integer, ByRef panel As Object)
-        Dim inString As String = ""
-        sp.EditInteractive = CInt(editInteractive)
+    ''' <summary>The probability plot of the procedure panels' settings, with the plot button's settings string.</summary>
+    Sub CmdProbPlotInit(ByRef sp As ScatterPlots.SpInParmsType, ByRef data() As ScatterPlots.PlotArrayType, ByRef numPlots As Integer, ByRef fileNames() As String, ByVal inString As String, ByVal plotType As Integer, ByRef panel As Object)
         PlotNormalProbabilityPlot(sp, data, numPlots, fileNames, inString, plotType, Nothing)
     End Sub
 
