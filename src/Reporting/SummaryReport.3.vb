@@ -99,6 +99,22 @@ Namespace Reporting
                 _caseRecords(_factorIndex).ScaledCoefficients(0) = _caseRecords(_factorIndex).ScaledCoefficients(0) - _caseRecords(_factorIndex).ScaledCoefficients(Delay) * _meanValues(Delay)
                 _caseRecords(_factorIndex).StandardErrors(Delay) = System.Math.Sqrt(_caseRecords(_factorIndex).VarianceFactors(Delay) / _eigenValues(Delay)) * _caseRecords(_factorIndex).ResidualSD
             Next Delay
+            ' The report sections read these results under their own names.
+            With _caseRecords(_factorIndex)
+                .Values = .ScaledCoefficients
+                .Deviations = .Coefficients
+                .Weights = .Coefficients
+                .Loadings = .Coefficients
+                .Counts = .StandardErrors
+                .Correlations = .VarianceFactors
+                .Residuals = .VarianceFactors
+                .VarianceInflation = .VarianceFactors
+                .Score = .RSquared
+                .Total = .RSquared
+                .Proportion = .RSquared
+                .CumulativePercent = .RSquared
+                .Limit = .ResidualSD
+            End With
         End Sub
         Private Sub PlotCoefficientTrace(ByVal d As Integer, ByVal e As Integer, ByVal g As Integer)
             Dim J As Integer

@@ -40,10 +40,10 @@ Partial Friend NotInheritable Class SummaryReport
             If Kind = 0 Then
                 ' The prediction is Coefficients(0) plus Coefficients(k) times predictor k. For
                 ' example, 2 + 0.5 × 4 = 4, and an actual of 5 gives a residual of 1.
-                Density = _caseRecords(_factorIndex).Coefficients(0)
+                Density = _caseRecords(_factorIndex).ScaledCoefficients(0)
                 For Color = 1 To LastRow
                     Index = Ranks(Color)
-                    Density = Density + Items(Factors2(Index).Var.VarNo) * _caseRecords(_factorIndex).Coefficients(Color)
+                    Density = Density + Items(Factors2(Index).Var.VarNo) * _caseRecords(_factorIndex).ScaledCoefficients(Color)
                 Next
                 Payloads(CurrentRow) = Density
                 If Not IsDBNull(Attachments(CurrentRow)) Then

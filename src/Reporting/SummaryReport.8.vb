@@ -30,7 +30,7 @@ Namespace Reporting
                 ' Scales the last record's loading by sqrt(|eigenvalue| / (SampleSize - 1)); with
                 ' eigenvalue 8, SampleSize 5 and loading 0.5 this gives 0.5 * sqrt(2) ≈ 0.707.
                 ' SampleSize must exceed 1, and Abs keeps a negative eigenvalue from yielding NaN.
-                _rowValues(1) = ValueFormatter.FormatValue(_caseRecords(LastRow).Loadings(Delay) * Math.Sqrt(Math.Abs(_eigenValues(Marker)) / (SampleSize - 1)), _columnFormats(1))
+                _rowValues(1) = ValueFormatter.FormatValue(_caseRecords(LastRow).Alphas(Delay) * Math.Sqrt(Math.Abs(_eigenValues(Marker)) / (SampleSize - 1)), _columnFormats(1))
                 ' The first row has no predecessor, so its change is its own cumulative percent;
                 ' cumulative 40 then 65 prints changes 40 and 25.
                 If Delay = 1 Then

@@ -17,7 +17,7 @@ Namespace Reporting
         ReDim Maxima(Cluster)
         ReDim Sums(Cluster)
 
-        Tolerance = 0
+        SampleSize = 0
         Radius = 0.0#
         ReDim Items(Closes)
         ReDim _selectedCases(Reserve)
@@ -54,7 +54,7 @@ Namespace Reporting
                         Drift = 1.0
                     End If
 
-                    Tolerance = Tolerance + 1
+                    SampleSize = SampleSize + 1
                     Radius = Radius + Drift
                     For Delay = 1 To Cluster
                         Width = CDbl(Items(Factors2(Delay).Var.VarNo))
@@ -66,7 +66,7 @@ Namespace Reporting
                         End If
                         ' The first valid row only seeds the means, because with no earlier weight
                         ' there is no cross-product term to add.
-                        If Tolerance > 1 Then
+                        If SampleSize > 1 Then
                             'Compute a running MEAN for each variable.
                             Height = Drift * (Width - _meanValues(Delay)) / Radius
 
@@ -106,7 +106,7 @@ Namespace Reporting
 
         ProgressReporter.DoEvents2()
 
-        Style = Tolerance
+        Style = SampleSize
         ' Partition -1 means usable data was found. With no valid row or no positive total weight,
         ' the sub stops with an error message.
         If Style > 0 And Radius > 0 Then
