@@ -667,9 +667,9 @@ Partial Public NotInheritable Class PassForm
         Me.P_154_Hotell2_1 = New System.Windows.Forms.ToolStripMenuItem()
         Me.P_004_MANOVA_1 = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripMenuItem23 = New System.Windows.Forms.ToolStripSeparator()
-        Me.CorrespondenceAnalysis = New System.Windows.Forms.ToolStripMenuItem()
+        Me.P_045_CorrespondenceAnalysis = New System.Windows.Forms.ToolStripMenuItem()
         Me.P_003_LogLin1b = New System.Windows.Forms.ToolStripMenuItem()
-        Me.MultidimensionalScaling = New System.Windows.Forms.ToolStripMenuItem()
+        Me.P_052_MultidimensionalScaling = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripMenuItem21 = New System.Windows.Forms.ToolStripSeparator()
         Me.Menu_Analysis_NonDetects = New System.Windows.Forms.ToolStripMenuItem()
         Me.P_262_NDAnova1e = New System.Windows.Forms.ToolStripMenuItem()
@@ -3768,7 +3768,7 @@ Partial Public NotInheritable Class PassForm
         '
         'Menu_Analysis_Multivariate
         '
-        Me.Menu_Analysis_Multivariate.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.P_048_Factor, Me.PrincipalComponents, Me.ToolStripSeparator112, Me.P_044_CanCorr_1, Me.EstimatedCovariance, Me.ToolStripMenuItem22, Me.P_046_Discrim_1, Me.P_155_Hotell1_1, Me.P_154_Hotell2_1, Me.P_004_MANOVA_1, Me.ToolStripMenuItem23, Me.CorrespondenceAnalysis, Me.P_003_LogLin1b, Me.MultidimensionalScaling, Me.ToolStripMenuItem21})
+        Me.Menu_Analysis_Multivariate.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.P_048_Factor, Me.PrincipalComponents, Me.ToolStripSeparator112, Me.P_044_CanCorr_1, Me.EstimatedCovariance, Me.ToolStripMenuItem22, Me.P_046_Discrim_1, Me.P_155_Hotell1_1, Me.P_154_Hotell2_1, Me.P_004_MANOVA_1, Me.ToolStripMenuItem23, Me.P_045_CorrespondenceAnalysis, Me.P_003_LogLin1b, Me.P_052_MultidimensionalScaling, Me.ToolStripMenuItem21})
         Me.Menu_Analysis_Multivariate.Name = "Menu_Analysis_Multivariate"
         Me.Menu_Analysis_Multivariate.Text = "Multivariate"
         '
@@ -3824,20 +3824,20 @@ Partial Public NotInheritable Class PassForm
         '
         Me.ToolStripMenuItem23.Name = "ToolStripMenuItem23"
         '
-        'CorrespondenceAnalysis
+        'P_045_CorrespondenceAnalysis
         '
-        Me.CorrespondenceAnalysis.Name = "CorrespondenceAnalysis"
-        Me.CorrespondenceAnalysis.Text = "Correspondence Analysis"
+        Me.P_045_CorrespondenceAnalysis.Name = "P_045_CorrespondenceAnalysis"
+        Me.P_045_CorrespondenceAnalysis.Text = "Correspondence Analysis"
         '
         'P_003_LogLin1b
         '
         Me.P_003_LogLin1b.Name = "P_003_LogLin1b"
         Me.P_003_LogLin1b.Text = "Log Lin1b"
         '
-        'MultidimensionalScaling
+        'P_052_MultidimensionalScaling
         '
-        Me.MultidimensionalScaling.Name = "MultidimensionalScaling"
-        Me.MultidimensionalScaling.Text = "Multidimensional Scaling"
+        Me.P_052_MultidimensionalScaling.Name = "P_052_MultidimensionalScaling"
+        Me.P_052_MultidimensionalScaling.Text = "Multidimensional Scaling"
         '
         'ToolStripMenuItem21
         '

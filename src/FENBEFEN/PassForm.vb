@@ -707,9 +707,9 @@ Partial Public NotInheritable Class PassForm
     Friend WithEvents P_154_Hotell2_1 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents P_004_MANOVA_1 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripMenuItem23 As System.Windows.Forms.ToolStripSeparator
-    Friend WithEvents CorrespondenceAnalysis As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents P_045_CorrespondenceAnalysis As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents P_003_LogLin1b As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents MultidimensionalScaling As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents P_052_MultidimensionalScaling As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripMenuItem21 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents Menu_Analysis_NonDetects As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents P_262_NDAnova1e As System.Windows.Forms.ToolStripMenuItem

@@ -342,15 +342,17 @@ Module ReportSettings
     End Property
 
     ''' <summary>
-    ''' Builds the procedure table from the procedure menu items the panel window declares. An
-    ''' item named P_nnn_Name stands for procedure nnn (MenuSetup.ParseItemValue reads the number
-    ''' the same way); the first such item names the procedure. Every procedure reached from the
+    ''' Builds the procedure table from the procedure menu items the panel window and the
+    ''' navigator declare. An item named P_nnn_Name stands for procedure nnn
+    ''' (MenuSetup.ParseItemValue reads the number the same way); the first such item names the
+    ''' procedure. Every procedure reached from the
     ''' menu has an input panel, except the six fixed forms of SeriesBuilder.FormKind. The table
     ''' reaches at least 200, the highest fixed form.
     ''' </summary>
     Private Function LoadProcedures() As ProcedureInfo()
         Dim names As New SortedDictionary(Of Integer, String)
-        For Each field As Reflection.FieldInfo In GetType(PanelFrm).GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic)
+        Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
+        For Each field As Reflection.FieldInfo In GetType(PanelFrm).GetFields(flags).Concat(GetType(PassForm).GetFields(flags))
             Dim parts() As String = field.Name.TrimStart("_"c).Split("_"c)
             If parts.Length >= 3 AndAlso parts(0) = "P" AndAlso parts(1).Length = 3 AndAlso IsNumeric(parts(1)) Then
                 Dim id As Integer = CInt(parts(1))
