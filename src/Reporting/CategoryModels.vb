@@ -210,7 +210,7 @@ Partial Module CategoryModels
     End Structure
 
     <Serializable()> Structure DesignInputType
-        Dim Alpha As Integer
+        Dim Alpha As Double
         Dim p1hatcc As Double
         Dim p1hatex As Double
         Dim p1hatnc As Double
@@ -634,7 +634,7 @@ Partial Module CategoryModels
         Dim AlphaText As String
         Dim AvsBGraphClrs As Double
         Dim bij As Double
-        Dim bndns As Double
+        Dim bndns As String
         Dim BoxGraphClrs As Double
         Dim BvsAGraphClrs As Double
         Dim c0006bcc391eef26445ef58c235fbf2e0 As Integer

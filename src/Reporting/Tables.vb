@@ -41,7 +41,7 @@ Partial Friend NotInheritable Class Tables
 
         ''' <summary>
         ''' Returns the display settings to their defaults before a report sets them again, and gives
-        ''' DFmt room for its entry 1.
+        ''' DFmt room for its entry 1 and Bp for the column (1) and row (2) settings.
         ''' </summary>
         Public Sub Reset()
             RowJustification = 0
@@ -52,6 +52,7 @@ Partial Friend NotInheritable Class Tables
             CustomColumnWidthString = ""
             SplitColumnHeadings = 0
             ReDim DFmt(1)
+            ReDim Bp(2)
         End Sub
 
         Public Sub ClearTable()
