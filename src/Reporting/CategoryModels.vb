@@ -911,8 +911,8 @@ Partial Module CategoryModels
         Dim Counts As CountPairType
         Dim CovariatesName As String
         Dim CriticalValue As Double
-        Dim Denominator1 As Integer
-        Dim Denominator2 As Integer
+        Dim Denominator1 As Double
+        Dim Denominator2 As Double
         Dim Design As DesignInputType
         Dim df As Double
         Dim DifferenceInterval As SectionVariable.P2IntervalType
@@ -1060,8 +1060,8 @@ Partial Module CategoryModels
         Dim MeanFlag As Integer
         Dim MeanLimit As SampleLimitType
         Dim meanRank1 As IntervalOptionType
-        Dim MeanSD1 As Integer
-        Dim MeanSD2 As Integer
+        Dim MeanSD1 As Double
+        Dim MeanSD2 As Double
         Dim MeasurementName As String
         Dim med1 As ConfidenceLimits.ConLimType
         Dim med2 As ConfidenceLimits.ConLimType
@@ -1589,7 +1589,7 @@ Partial Module CategoryModels
         Dim VDiffCI As Double
         Dim vSampleFreq1 As Double
         Dim vSampleFreq2 As Double
-        Dim vSampleMean2 As Integer
+        Dim vSampleMean2 As Double
         Dim vSampleProp1 As Double
         Dim vSampleProp2 As Double
         Dim vSamplesize As Double
@@ -1640,7 +1640,7 @@ Partial Module CategoryModels
     <Serializable()> Structure SampleSummaryType
         Dim vSampleFreq1 As Double
         Dim vSampleFreq2 As Double
-        Dim vSampleMean1 As Integer
+        Dim vSampleMean1 As Double
         Dim vSampleProp1 As Double
         Dim vSampleProp2 As Double
     End Structure
