@@ -9,7 +9,7 @@ Imports Reporting
 Public Class MultivariateTests
 
     ''' <summary>Types the rows, opens the panel from item, lets setup set its fields, runs it and returns the report.</summary>
-    Private Shared Function RunFromNavigator(ByVal rows()() As String, ByVal item As Func(Of FENBEFEN.PassForm, ToolStripMenuItem), ByVal id As Integer, ByVal setup As Action(Of FENBEFEN.PanelFrm)) As String
+    Friend Shared Function RunFromNavigator(ByVal rows()() As String, ByVal item As Func(Of FENBEFEN.PassForm, ToolStripMenuItem), ByVal id As Integer, ByVal setup As Action(Of FENBEFEN.PanelFrm)) As String
         Dim sheet = AppContext.ActiveDocument.MainWindow.DataSheet
         AppContext.ActiveDocument.MainWindow.Show()
         sheet.ClearRange(-1, -1, -1, -1, False)

@@ -1,7 +1,7 @@
 Imports Reporting
 
 ''' <summary>
-''' The one-proportion procedures (ProportionIntervalCalculator) run through the panel's run
+''' The one-proportion procedures (ProportionIntervalCalculator: 57, 418, 419, 420) run through the panel's run
 ''' switch on typed counts: 7 successes in 20 trials.
 ''' </summary>
 Public Class ProportionTests
@@ -16,11 +16,21 @@ Public Class ProportionTests
         Assert.Contains("0.263175", report)
     End Sub
 
+    <Theory>
+    <InlineData(418, "0.749989")>
+    <InlineData(419, "0.993534")>
+    Public Sub OneSidedTestsMoveTheReferenceByTheMargin(ByVal procedure As Integer, ByVal probability As String)
+        ' Reference 0.5, margin 0.1, higher proportions better (list 18 at 0): non-inferiority
+        ' tests P(X >= 7 | 0.4), superiority P(X >= 7 | 0.6).
+        Dim report As String = Run(If(procedure = 418, Function(p As FENBEFEN.PassForm) p.P_418_Prop1NI, Function(p As FENBEFEN.PassForm) p.P_419_Prop1Sup), procedure, {45, 0.5}, {3, 0.1}, {18, 0})
+        Assert.Contains(probability, report)
+    End Sub
+
     <Fact>
     Public Sub EquivalenceTestsBothLimits()
         ' Limits 0.35 - 0.2 and 0.35 + 0.2: P(X >= 7 | 0.15) = 0.021935, P(X <= 7 | 0.55) =
         ' 0.058034.
-        Dim report As String = Run(Function(p) p.P_420_Prop1Eq, 420, {45, 0.35}, {49, 0.2})
+        Dim report As String = Run(Function(p) p.P_420_Prop1Eq, 420, {45, 0.35}, {49, 0.2}, {50, 0.2})
         Assert.Contains("0.021935", report)
         Assert.Contains("0.058034", report)
     End Sub

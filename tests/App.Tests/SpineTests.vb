@@ -15,25 +15,17 @@ Public Class SpineTests
 
     <Fact>
     Public Sub CorrelationMatrixOfTypedDataIsWrittenToTheReportWindow()
-        Dim main As FENBEFEN.GridForm = AppContext.ActiveDocument.MainWindow
-        main.Show()
         ' Pearson's r of (1, 2, 3, 4) and (2, 1, 4, 3): 3 / sqrt(5 * 5) = 0.6.
-        Dim data(,) As String = {{"1", "2"}, {"2", "1"}, {"3", "4"}, {"4", "3"}}
-        main.DataSheet.ClearRange(-1, -1, -1, -1, False)
-        For row As Integer = 0 To 3
-            main.DataSheet.SetText(row, 0, data(row, 0))
-            main.DataSheet.SetText(row, 1, data(row, 1))
-        Next
-        Dim panel As FENBEFEN.PanelFrm = OpenCorrelationPanel()
-        panel.Textbox1(1).Text = "1 2"
-        panel.GetGreenButton().PerformClick()
-
-        Dim path As String = IO.Path.GetTempFileName()
-        ReportSettings.EditorHost.textControl1.Save(path, TXTextControl.StreamType.PlainText)
-        Dim report As String = IO.File.ReadAllText(path)
-        IO.File.Delete(path)
-        Assert.Contains("C1" & vbTab & "1" & vbTab & "0.6", report)
-        Assert.Contains("C2" & vbTab & "0.6" & vbTab & "1", report)
+        Dim rows()() As String = {({"1", "2"}), ({"2", "1"}), ({"3", "4"}), ({"4", "3"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_056_CorrMat_1, 56, 
+            Sub(p)
+                p.Textbox1(1).Text = "1 2"
+                ' The control variables' and output columns' default text is hidden in the string table.
+                p.Textbox1(2).Text = ""
+                p.Textbox1(9).Text = ""
+                p.Textbox1(10).Text = ""
+            End Sub)
+        ReportRun.AssertShows(report, 0.6, 0.0000001)
     End Sub
 
     <Fact>
