@@ -59,6 +59,8 @@ Public Class MultipleRegressionTests
         cells(207).Values(0) = 0.05
         cells(100).Values(0) = 0.05
         Dim builder As New ReportBuilder5
+        ' As the panel's Run does, the report window is set up first.
+        ReportPrinter.ConfigureOutputForm(ReportSettings.EditorHost)
         Using panel As New FENBEFEN.PanelFrm
             builder.BuildModel(procedure, cells, panel)
         End Using
