@@ -54,7 +54,7 @@ Namespace Reporting
             ReportPrinter.ApplyFormatting(HeData, 0, 0)
 
             'Text Command
-            _centerX = (_columns(1).ColumnItem(1).BoundsRecord + _columns(2).ColumnItem(2).BoundsRecord) / 2.0#
+            _centerX = (_columns(1).Values(1).Mean + _columns(2).Values(2).Mean) / 2.0#
             ' When DegreesOfFreedom is nonzero, the bounds are percentages of the centre value.
             ' For example, with a centre of 50, a Tolerance of 10 and a LowerBound of 20, Sigma is
             ' 5 and ZScore is 10. Otherwise both are used as absolute values.

@@ -10,10 +10,10 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         'Set Title Runner
         ReportPrinter.InitializeRuler(HeData.TitleRuler)
 
-        ' Only indexes 1 and 2 are used, so index 0 gets no column items.
+        ' Only indexes 1 and 2 are used, so index 0 gets no period values.
         ReDim _columns(2)
-        ReDim _columns(1).ColumnItem(2)
-        ReDim _columns(2).ColumnItem(2)
+        ReDim _columns(1).Values(2)
+        ReDim _columns(2).Values(2)
 
         Cursor.Current = Cursors.WaitCursor
         ReportSettings.RulerCounter = 0

@@ -39,14 +39,14 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         _cellValues(7) = ValueFormatter.FormatValue(FirstSample.LowerLimit, FileName)
         _cellValues(8) = ValueFormatter.FormatValue(FirstSample.UpperLimit, FileName)
         ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), Offset2, firstMean, Offset2, _cellValues(4), Offset2, _cellValues(5), Offset2, _cellValues(6), Offset2, _cellValues(7), Offset2, _cellValues(8), Offset2, HeData)
-        ' -1.7E+308 marks a missing cell mean. This row pairs the diagonal cells, Cells(1) of the
-        ' first column with Cells(2) of the second. Both must be present before they are pooled.
-        If (_columns(1).Cells(1).Mean <> -1.7E+308) And (_columns(2).Cells(2).Mean <> -1.7E+308) Then
+        ' -1.7E+308 marks a missing cell mean. This row pairs the diagonal cells, Values(1) of the
+        ' first column with Values(2) of the second. Both must be present before they are pooled.
+        If (_columns(1).Values(1).Mean <> -1.7E+308) And (_columns(2).Values(2).Mean <> -1.7E+308) Then
             ' This sets ScaleStep, which the next row prints as its standard error.
-            StatisticsHelpers.ComputePooledStandardError(_columns(1).Cells(1).Count, _columns(1).Cells(1).StdDev, _columns(2).Cells(2).Count, _columns(2).Cells(2).StdDev, AxisMax, ScaleStep)
+            StatisticsHelpers.ComputePooledStandardError(_columns(1).Values(1).Count, _columns(1).Values(1).StdDev, _columns(2).Values(2).Count, _columns(2).Values(2).StdDev, AxisMax, ScaleStep)
             ' This is an unweighted average of the two cell means, so counts do not matter. For
             ' example, means of 10 and 14 give 12 even when the counts are 3 and 300.
-            PValue = (_columns(1).Cells(1).Mean + _columns(2).Cells(2).Mean) / 2
+            PValue = (_columns(1).Values(1).Mean + _columns(2).Values(2).Mean) / 2
         Else
             PValue = -1.7E+308
             ' ScaleStep is reset to the sentinel so a value from an earlier pair is not printed
@@ -55,7 +55,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         End If
         _cellValues = New Object(8) {}
         _cellValues(1) = StringTable.GetString(963272) + _columns(1).Name + StringTable.GetString(36888)
-        _cellValues(2) = _columns(1).Cells(1).Count + _columns(2).Cells(2).Count
+        _cellValues(2) = _columns(1).Values(1).Count + _columns(2).Values(2).Count
         ' The mean is kept as a string because PValue is overwritten by the period rows. The
         ' paragraph needs this formatted value.
         Dim diagonalMean As String = ValueFormatter.FormatValue(PValue, FileName)
@@ -66,18 +66,18 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         _cellValues(7) = ValueFormatter.FormatValue(-1.7E+308, FileName)
         _cellValues(8) = ValueFormatter.FormatValue(-1.7E+308, FileName)
         ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), Offset2, diagonalMean, Offset2, _cellValues(4), Offset2, _cellValues(5), Offset2, _cellValues(6), Offset2, _cellValues(7), Offset2, _cellValues(8), Offset2, HeData)
-        ' This row pairs the off-diagonal cells, Cells(2) of the first column with Cells(1) of the
+        ' This row pairs the off-diagonal cells, Values(2) of the first column with Values(1) of the
         ' second.
-        If (_columns(1).Cells(2).Mean <> -1.7E+308) And (_columns(2).Cells(1).Mean <> -1.7E+308) Then
-            CriticalValue = (_columns(1).Cells(2).Mean + _columns(2).Cells(1).Mean) / 2
-            StatisticsHelpers.ComputePooledStandardError(_columns(1).Cells(2).Count, _columns(1).Cells(2).StdDev, _columns(2).Cells(1).Count, _columns(2).Cells(1).StdDev, AxisMax, ScaleStep)
+        If (_columns(1).Values(2).Mean <> -1.7E+308) And (_columns(2).Values(1).Mean <> -1.7E+308) Then
+            CriticalValue = (_columns(1).Values(2).Mean + _columns(2).Values(1).Mean) / 2
+            StatisticsHelpers.ComputePooledStandardError(_columns(1).Values(2).Count, _columns(1).Values(2).StdDev, _columns(2).Values(1).Count, _columns(2).Values(1).StdDev, AxisMax, ScaleStep)
         Else
             CriticalValue = -1.7E+308
             ScaleStep = -1.7E+308
         End If
         _cellValues = New Object(8) {}
         _cellValues(1) = StringTable.GetString(963295) + _columns(2).Name + StringTable.GetString(36888)
-        _cellValues(2) = _columns(1).Cells(1).Count + _columns(2).Cells(2).Count
+        _cellValues(2) = _columns(1).Values(1).Count + _columns(2).Values(2).Count
         ' The mean is captured as a string before CriticalValue is reused for the second period
         ' row.
         Dim offDiagonalMean As String = ValueFormatter.FormatValue(CriticalValue, FileName)
@@ -98,18 +98,18 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         _cellValues(7) = ValueFormatter.FormatValue(PreviousSample.LowerLimit, FileName)
         _cellValues(8) = ValueFormatter.FormatValue(PreviousSample.UpperLimit, FileName)
         ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), Offset2, secondMean, Offset2, _cellValues(4), Offset2, _cellValues(5), Offset2, _cellValues(6), Offset2, _cellValues(7), Offset2, _cellValues(8), Offset2, HeData)
-        ' The period rows pool each cell index across both columns: Cells(1) here and Cells(2) in
+        ' The period rows pool each cell index across both columns: Values(1) here and Values(2) in
         ' the next row. This reuses PValue, CriticalValue and ScaleStep.
-        If (_columns(1).Cells(1).Mean <> -1.7E+308) And (_columns(2).Cells(1).Mean <> -1.7E+308) Then
-            StatisticsHelpers.ComputePooledStandardError(_columns(1).Cells(1).Count, _columns(1).Cells(1).StdDev, _columns(2).Cells(1).Count, _columns(2).Cells(1).StdDev, AxisMax, ScaleStep)
-            PValue = (_columns(1).Cells(1).Mean + _columns(2).Cells(1).Mean) / 2
+        If (_columns(1).Values(1).Mean <> -1.7E+308) And (_columns(2).Values(1).Mean <> -1.7E+308) Then
+            StatisticsHelpers.ComputePooledStandardError(_columns(1).Values(1).Count, _columns(1).Values(1).StdDev, _columns(2).Values(1).Count, _columns(2).Values(1).StdDev, AxisMax, ScaleStep)
+            PValue = (_columns(1).Values(1).Mean + _columns(2).Values(1).Mean) / 2
         Else
             PValue = -1.7E+308
             ScaleStep = -1.7E+308
         End If
         _cellValues = New Object(8) {}
         _cellValues(1) = StringTable.GetString(963345)
-        _cellValues(2) = _columns(1).Cells(1).Count + _columns(2).Cells(1).Count
+        _cellValues(2) = _columns(1).Values(1).Count + _columns(2).Values(1).Count
         Dim periodOneMean As String = ValueFormatter.FormatValue(PValue, FileName)
         _cellValues(4) = ValueFormatter.FormatValue(-1.7E+308, VariableName)
         _cellValues(5) = ValueFormatter.FormatValue(ScaleStep, VariableName)
@@ -117,18 +117,18 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         _cellValues(7) = ValueFormatter.FormatValue(-1.7E+308, FileName)
         _cellValues(8) = ValueFormatter.FormatValue(-1.7E+308, FileName)
         ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), Offset2, periodOneMean, Offset2, _cellValues(4), Offset2, _cellValues(5), Offset2, _cellValues(6), Offset2, _cellValues(7), Offset2, _cellValues(8), Offset2, HeData)
-        ' This pools Cells(2) from both columns and follows the same missing-value rule as the
+        ' This pools Values(2) from both columns and follows the same missing-value rule as the
         ' pairs above.
-        If (_columns(1).Cells(2).Mean <> -1.7E+308) And (_columns(2).Cells(2).Mean <> -1.7E+308) Then
-            StatisticsHelpers.ComputePooledStandardError(_columns(1).Cells(2).Count, _columns(1).Cells(2).StdDev, _columns(2).Cells(2).Count, _columns(2).Cells(2).StdDev, AxisMax, ScaleStep)
-            CriticalValue = (_columns(1).Cells(2).Mean + _columns(2).Cells(2).Mean) / 2
+        If (_columns(1).Values(2).Mean <> -1.7E+308) And (_columns(2).Values(2).Mean <> -1.7E+308) Then
+            StatisticsHelpers.ComputePooledStandardError(_columns(1).Values(2).Count, _columns(1).Values(2).StdDev, _columns(2).Values(2).Count, _columns(2).Values(2).StdDev, AxisMax, ScaleStep)
+            CriticalValue = (_columns(1).Values(2).Mean + _columns(2).Values(2).Mean) / 2
         Else
             CriticalValue = -1.7E+308
             ScaleStep = -1.7E+308
         End If
         _cellValues = New Object(8) {}
         _cellValues(1) = StringTable.GetString(963376)
-        _cellValues(2) = _columns(1).Cells(2).Count + _columns(2).Cells(2).Count
+        _cellValues(2) = _columns(1).Values(2).Count + _columns(2).Values(2).Count
         Dim periodTwoMean As String = ValueFormatter.FormatValue(CriticalValue, FileName)
         _cellValues(4) = ValueFormatter.FormatValue(-1.7E+308, VariableName)
         _cellValues(5) = ValueFormatter.FormatValue(ScaleStep, VariableName)
@@ -148,30 +148,30 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         _cellValues(8) = ValueFormatter.FormatValue(CurrentSample.UpperLimit, FileName)
         ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), Offset2, thirdMean, Offset2, _cellValues(4), Offset2, _cellValues(5), Offset2, _cellValues(6), Offset2, _cellValues(7), Offset2, _cellValues(8), Offset2, HeData)
         _cellValues = New Object(8) {}
-        ' The summary rows print counts, means and spread from each column's Summary. The
+        ' The summary rows print counts, means and spread from each column's Total. The
         ' statistic and limit columns get the sentinel.
         _cellValues(1) = StringTable.GetString(963440) + _columns(1).Name + StringTable.GetString(433444) + _columns(2).Name + StringTable.GetString(963449)
-        _cellValues(2) = _columns(1).Summary.Count
-        Dim firstColumnMean As String = ValueFormatter.FormatValue(_columns(1).Summary.Mean, FileName)
-        _cellValues(4) = ValueFormatter.FormatValue(_columns(1).Summary.StdDev, VariableName)
-        _cellValues(5) = ValueFormatter.FormatValue(_columns(1).Summary.StdError, VariableName)
+        _cellValues(2) = _columns(1).Total.Count
+        Dim firstColumnMean As String = ValueFormatter.FormatValue(_columns(1).Total.Mean, FileName)
+        _cellValues(4) = ValueFormatter.FormatValue(_columns(1).Total.StdDev, VariableName)
+        _cellValues(5) = ValueFormatter.FormatValue(_columns(1).Total.StdError, VariableName)
         _cellValues(6) = ValueFormatter.FormatValue(-1.7E+308, GroupName)
         _cellValues(7) = ValueFormatter.FormatValue(-1.7E+308, FileName)
         _cellValues(8) = ValueFormatter.FormatValue(-1.7E+308, FileName)
         ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), Offset2, firstColumnMean, Offset2, _cellValues(4), Offset2, _cellValues(5), Offset2, _cellValues(6), Offset2, _cellValues(7), Offset2, _cellValues(8), Offset2, HeData)
         _cellValues = New Object(8) {}
         _cellValues(1) = StringTable.GetString(963440) + _columns(1).Name + StringTable.GetString(433444) + _columns(2).Name + StringTable.GetString(963468)
-        _cellValues(2) = _columns(2).Summary.Count
-        Dim secondColumnMean As String = ValueFormatter.FormatValue(_columns(2).Summary.Mean, FileName)
-        _cellValues(4) = ValueFormatter.FormatValue(_columns(2).Summary.StdDev, VariableName)
-        _cellValues(5) = ValueFormatter.FormatValue(_columns(2).Summary.StdError, VariableName)
+        _cellValues(2) = _columns(2).Total.Count
+        Dim secondColumnMean As String = ValueFormatter.FormatValue(_columns(2).Total.Mean, FileName)
+        _cellValues(4) = ValueFormatter.FormatValue(_columns(2).Total.StdDev, VariableName)
+        _cellValues(5) = ValueFormatter.FormatValue(_columns(2).Total.StdError, VariableName)
         _cellValues(6) = ValueFormatter.FormatValue(-1.7E+308, GroupName)
         _cellValues(7) = ValueFormatter.FormatValue(-1.7E+308, FileName)
         _cellValues(8) = ValueFormatter.FormatValue(-1.7E+308, FileName)
         ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), Offset2, secondColumnMean, Offset2, _cellValues(4), Offset2, _cellValues(5), Offset2, _cellValues(6), Offset2, _cellValues(7), Offset2, _cellValues(8), Offset2, HeData)
-        ' The paragraph appears only when both columns have Difference counts above zero and Chi
+        ' The paragraph appears only when both columns have Diff counts above zero and Chi
         ' is nonzero. It quotes the means formatted above.
-        If (_columns(1).Difference.Count > 0) And (_columns(2).Difference.Count > 0) And (Chi <> 0) Then
+        If (_columns(1).Diff.Count > 0) And (_columns(2).Diff.Count > 0) And (Chi <> 0) Then
             ' New String(1) holds indices 0 and 1. Only index 1 is filled, and the whole paragraph
             ' is built into that single entry.
             Categories = New String(1) {}

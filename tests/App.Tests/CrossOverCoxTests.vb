@@ -1,0 +1,91 @@
+Imports Reporting
+
+''' <summary>
+''' The two-period cross-over analyses (ScatterPlotBuilder: 145, 415, 416, 417) and the Cox
+''' regressions (162, 421, 422, 423), run from the navigator on data typed into the sheet.
+''' </summary>
+Public Class CrossOverCoxTests
+
+    ''' <summary>
+    ''' Period 1 in C1, period 2 in C2, the sequence (1 or 2) in C3: four subjects in each. Half
+    ''' period differences 2, 1.5, 2, 0.5 (sequence 1) and -2, -0.5, -2, -0.5 (sequence 2).
+    ''' </summary>
+    Private Shared ReadOnly CrossOverRows()() As String = {({"10", "14", "1"}), ({"12", "15", "1"}), ({"9", "13", "1"}), ({"11", "12", "1"}), ({"15", "11", "2"}), ({"13", "12", "2"}), ({"16", "12", "2"}), ({"14", "13", "2"})}
+
+    ''' <summary>Runs a cross-over panel with only the sections kept on switched on.</summary>
+    Private Shared Function RunCrossOver(ByVal item As Func(Of FENBEFEN.PassForm, ToolStripMenuItem), ByVal id As Integer, ByVal keep() As Integer, ByVal setup As Action(Of FENBEFEN.PanelFrm)) As String
+        Dim report = MultivariateTests.RunFromNavigator(CrossOverRows, item, id,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(2).Text = "2"
+                p.Textbox1(3).Text = "3"
+                p.Combobox1(4).Text = "A"
+                p.Combobox1(5).Text = "B"
+                p.Combobox1(8).Text = "95"
+                p.Combobox1(27).Text = "0.05"
+                For Each box In {12, 13, 14, 15, 16, 17, 18, 23, 24, 36, 37, 75, 129, 130, 164}
+                    If p.ControlDefs(box).Values IsNot Nothing AndAlso Not keep.Contains(box) Then p.ControlDefs(box).Values(0) = 0
+                Next
+                setup(p)
+            End Sub)
+        Return report
+    End Function
+
+    ''' <summary>
+    ''' Cross-over (145): treatment means (10.5 + 12) / 2 = 11.25 and (13.5 + 14.5) / 2 = 14;
+    ''' carryover (totals) -2.5 with standard error sqrt(19 / 12) = 1.258306; the two-sided test
+    ''' of the treatment difference 1.5 - (-1.25) = 2.75, standard error sqrt(3.75 / 6 / 2) =
+    ''' 0.559017, t 4.919350 on 6 df, p 0.0026585.
+    ''' </summary>
+    <Fact>
+    Public Sub CrossOverTreatmentDifference()
+        Dim report = RunCrossOver(Function(n) n.P_145_CrossOver, 145, {12, 129},
+            Sub(p)
+                p.Textbox1(69).Text = "0"
+                p.ControlDefs(145).Values(0) = 0
+            End Sub)
+        ReportRun.AssertShows(report, 11.25, 0.000001)
+        ReportRun.AssertShows(report, 14, 0.000001)
+        ReportRun.AssertShows(report, -2.5, 0.000001)
+        ReportRun.AssertShows(report, 1.258306, 0.00001)
+        ReportRun.AssertShows(report, 0.559017, 0.00001)
+        ReportRun.AssertShows(report, 4.91935, 0.000001)
+        ReportRun.AssertShows(report, 0.0026585, 0.0000001)
+    End Sub
+
+    ''' <summary>
+    ''' Non-inferiority (415) and superiority (416) with margin 1, higher better (list 145 at 0):
+    ''' the difference 2.75 is tested against -1 and +1, t = 3.75 / 0.559017 = 6.708204 and
+    ''' 1.25 / 0.559017 = 3.130495 on 6 df, upper p 0.0002665 and 0.0101559.
+    ''' </summary>
+    <Theory>
+    <InlineData(415, 6.708204, 0.0002665)>
+    <InlineData(416, 3.130495, 0.0101559)>
+    Public Sub CrossOverOneSidedTestsShiftByTheMargin(ByVal id As Integer, ByVal t As Double, ByVal probability As Double)
+        Dim report = RunCrossOver(If(id = 415, Function(n As FENBEFEN.PassForm) n.P_415_CrossOverNI, Function(n As FENBEFEN.PassForm) n.P_416_CrossOverSup), id, {129},
+            Sub(p)
+                p.Textbox1(69).Text = "1"
+                p.ControlDefs(145).Values(0) = 0
+            End Sub)
+        ReportRun.AssertShows(report, t, 0.000001)
+        ReportRun.AssertShows(report, probability, 0.0000001)
+    End Sub
+
+    ''' <summary>
+    ''' Equivalence (417) within -5 and 5: the 90% limits 2.75 -+ 1.943180 * 0.559017 = 1.663729
+    ''' and 3.836271; Westlake's symmetric limit 3.554908 (k1 + k2 = 2 (11.25 - 14) / 0.559017).
+    ''' </summary>
+    <Fact>
+    Public Sub CrossOverEquivalenceLimits()
+        Dim report = RunCrossOver(Function(n) n.P_417_CrossOverEq, 417, {14},
+            Sub(p)
+                p.Combobox1(6).Text = "5"
+                p.Combobox1(28).Text = ""
+                p.ControlDefs(7).Values(0) = 0
+            End Sub)
+        ReportRun.AssertShows(report, 1.66373, 0.00001)
+        ReportRun.AssertShows(report, 3.83627, 0.00001)
+        ReportRun.AssertShows(report, 3.55491, 0.00001)
+    End Sub
+
+End Class
