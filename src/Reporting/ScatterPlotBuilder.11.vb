@@ -30,8 +30,8 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
 
         ' Pairs are crossed: the first column's first point with the second column's second point,
         ' and the reverse for Theta. With (10, 14) and (12, 20), _centerX is 15 and Theta is 13.
-        _centerX = (_columns(1).Points(1).Value + _columns(2).Points(2).Value) / 2
-        Theta = (_columns(1).Points(2).Value + _columns(2).Points(1).Value) / 2
+        _centerX = (_columns(1).Values(1).Mean + _columns(2).Values(2).Mean) / 2
+        Theta = (_columns(1).Values(2).Mean + _columns(2).Values(1).Mean) / 2
 
         ' A nonzero DegreesOfFreedom reads both limits as percentages of _centerX. With _centerX
         ' 15 and Tolerance 10, Sigma is 1.5. Otherwise the limits are used as absolute values.

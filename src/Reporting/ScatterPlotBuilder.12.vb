@@ -23,8 +23,8 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
 
 		' The two means are averaged across crossed column items: item 1 of column 1 with item 2
 		' of column 2, and the reverse for Theta.
-		_centerX = (_columns(1).ColumnItem(1).BoundsRecord + _columns(2).ColumnItem(2).BoundsRecord) / 2
-		Theta = (_columns(1).ColumnItem(2).BoundsRecord + _columns(2).ColumnItem(1).BoundsRecord) / 2
+		_centerX = (_columns(1).Values(1).Mean + _columns(2).Values(2).Mean) / 2
+		Theta = (_columns(1).Values(2).Mean + _columns(2).Values(1).Mean) / 2
 		' A nonzero DegreesOfFreedom reads Tolerance and LowerBound as percentages of _centerX.
 		' Otherwise they are used as absolute bounds.
 		If DegreesOfFreedom <> 0 Then

@@ -44,7 +44,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
 		' When DegreesOfFreedom is nonzero, Tolerance and LowerBound are percentages of the
 		' midpoint of the two bounds. Bounds 10 and 30 give 20, and a Tolerance of 5 then gives a
 		' Sigma of 1. Otherwise they are used as they are.
-		_centerX=(_columns(1).ColumnItem(1).BoundsRecord+_columns(2).ColumnItem(2).BoundsRecord)/2
+		_centerX=(_columns(1).Values(1).Mean+_columns(2).Values(2).Mean)/2
 		If DegreesOfFreedom<>0 Then
 			Sigma=_centerX*(Tolerance/100)
 			ZScore=_centerX*(LowerBound/100)

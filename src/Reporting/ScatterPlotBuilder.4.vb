@@ -45,10 +45,10 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         _cellValues(1) = SelectedIndex
         _cellValues(2) = 1
         _cellValues(3) = _columns(1).Name
-        _cellValues(4) = _columns(SelectedIndex).Cells(1).Count
-        _cellValues(5) = ValueFormatter.FormatValue(_columns(SelectedIndex).Cells(1).Mean, FileName)
-        _cellValues(6) = ValueFormatter.FormatValue(_columns(SelectedIndex).Cells(1).StdDev, VariableName)
-        _cellValues(7) = ValueFormatter.FormatValue(_columns(SelectedIndex).Cells(1).StdError, VariableName)
+        _cellValues(4) = _columns(SelectedIndex).Values(1).Count
+        _cellValues(5) = ValueFormatter.FormatValue(_columns(SelectedIndex).Values(1).Mean, FileName)
+        _cellValues(6) = ValueFormatter.FormatValue(_columns(SelectedIndex).Values(1).StdDev, VariableName)
+        _cellValues(7) = ValueFormatter.FormatValue(_columns(SelectedIndex).Values(1).StdError, VariableName)
         ' The three label cells use offset 0 and the four numeric cells use Offset2.
         ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), 0, _cellValues(3), 0, _cellValues(4), Offset2, _cellValues(5), Offset2, _cellValues(6), Offset2, _cellValues(7), Offset2, HeData)
         SelectedIndex = 2
@@ -56,10 +56,10 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         _cellValues(1) = SelectedIndex
         _cellValues(2) = 2
         _cellValues(3) = _columns(1).Name
-        _cellValues(4) = _columns(SelectedIndex).Cells(2).Count
-        _cellValues(5) = ValueFormatter.FormatValue(_columns(SelectedIndex).Cells(2).Mean, FileName)
-        _cellValues(6) = ValueFormatter.FormatValue(_columns(SelectedIndex).Cells(2).StdDev, VariableName)
-        _cellValues(7) = ValueFormatter.FormatValue(_columns(SelectedIndex).Cells(2).StdError, VariableName)
+        _cellValues(4) = _columns(SelectedIndex).Values(2).Count
+        _cellValues(5) = ValueFormatter.FormatValue(_columns(SelectedIndex).Values(2).Mean, FileName)
+        _cellValues(6) = ValueFormatter.FormatValue(_columns(SelectedIndex).Values(2).StdDev, VariableName)
+        _cellValues(7) = ValueFormatter.FormatValue(_columns(SelectedIndex).Values(2).StdError, VariableName)
         ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), 0, _cellValues(3), 0, _cellValues(4), Offset2, _cellValues(5), Offset2, _cellValues(6), Offset2, _cellValues(7), Offset2, HeData)
 
 
@@ -68,10 +68,10 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         _cellValues(1) = SelectedIndex
         _cellValues(2) = 2
         _cellValues(3) = _columns(2).Name
-        _cellValues(4) = _columns(SelectedIndex).Cells(1).Count
-        _cellValues(5) = ValueFormatter.FormatValue(_columns(SelectedIndex).Cells(2).Mean, FileName)
-        _cellValues(6) = ValueFormatter.FormatValue(_columns(SelectedIndex).Cells(2).StdDev, VariableName)
-        _cellValues(7) = ValueFormatter.FormatValue(_columns(SelectedIndex).Cells(2).StdError, VariableName)
+        _cellValues(4) = _columns(SelectedIndex).Values(1).Count
+        _cellValues(5) = ValueFormatter.FormatValue(_columns(SelectedIndex).Values(2).Mean, FileName)
+        _cellValues(6) = ValueFormatter.FormatValue(_columns(SelectedIndex).Values(2).StdDev, VariableName)
+        _cellValues(7) = ValueFormatter.FormatValue(_columns(SelectedIndex).Values(2).StdError, VariableName)
         ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), 0, _cellValues(3), 0, _cellValues(4), Offset2, _cellValues(5), Offset2, _cellValues(6), Offset2, _cellValues(7), Offset2, HeData)
 
         SelectedIndex = 2
@@ -79,10 +79,10 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         _cellValues(1) = SelectedIndex
         _cellValues(2) = 1
         _cellValues(3) = _columns(2).Name
-        _cellValues(4) = _columns(SelectedIndex).Cells(2).Count
-        _cellValues(5) = ValueFormatter.FormatValue(_columns(SelectedIndex).Cells(1).Mean, FileName)
-        _cellValues(6) = ValueFormatter.FormatValue(_columns(SelectedIndex).Cells(1).StdDev, VariableName)
-        _cellValues(7) = ValueFormatter.FormatValue(_columns(SelectedIndex).Cells(1).StdError, VariableName)
+        _cellValues(4) = _columns(SelectedIndex).Values(2).Count
+        _cellValues(5) = ValueFormatter.FormatValue(_columns(SelectedIndex).Values(1).Mean, FileName)
+        _cellValues(6) = ValueFormatter.FormatValue(_columns(SelectedIndex).Values(1).StdDev, VariableName)
+        _cellValues(7) = ValueFormatter.FormatValue(_columns(SelectedIndex).Values(1).StdError, VariableName)
         ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), 0, _cellValues(3), 0, _cellValues(4), Offset2, _cellValues(5), Offset2, _cellValues(6), Offset2, _cellValues(7), Offset2, HeData)
 
         SelectedIndex = 1
@@ -90,10 +90,10 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         _cellValues(1) = SelectedIndex
         _cellValues(2) = StringTable.GetString(808044)
         _cellValues(3) = StringTable.GetString(37189) + _columns(2).Name + StringTable.GetString(341362) + _columns(1).Name + StringTable.GetString(965414)
-        _cellValues(4) = _columns(SelectedIndex).Interaction.Count
-        _cellValues(5) = ValueFormatter.FormatValue(_columns(SelectedIndex).Interaction.Mean, FileName)
-        _cellValues(6) = ValueFormatter.FormatValue(_columns(SelectedIndex).Interaction.StdDev, VariableName)
-        _cellValues(7) = ValueFormatter.FormatValue(_columns(SelectedIndex).Interaction.StdError, VariableName)
+        _cellValues(4) = _columns(SelectedIndex).Diff.Count
+        _cellValues(5) = ValueFormatter.FormatValue(_columns(SelectedIndex).Diff.Mean, FileName)
+        _cellValues(6) = ValueFormatter.FormatValue(_columns(SelectedIndex).Diff.StdDev, VariableName)
+        _cellValues(7) = ValueFormatter.FormatValue(_columns(SelectedIndex).Diff.StdError, VariableName)
         ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), 0, _cellValues(3), 0, _cellValues(4), Offset2, _cellValues(5), Offset2, _cellValues(6), Offset2, _cellValues(7), Offset2, HeData)
 
         SelectedIndex = 2
@@ -101,10 +101,10 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         _cellValues(1) = SelectedIndex
         _cellValues(2) = StringTable.GetString(808044)
         _cellValues(3) = StringTable.GetString(37189) + _columns(2).Name + StringTable.GetString(341362) + _columns(1).Name + StringTable.GetString(965414)
-        _cellValues(4) = _columns(SelectedIndex).Interaction.Count
-        _cellValues(5) = ValueFormatter.FormatValue(_columns(SelectedIndex).Interaction.Mean, FileName)
-        _cellValues(6) = ValueFormatter.FormatValue(_columns(SelectedIndex).Interaction.StdDev, VariableName)
-        _cellValues(7) = ValueFormatter.FormatValue(_columns(SelectedIndex).Interaction.StdError, VariableName)
+        _cellValues(4) = _columns(SelectedIndex).Diff.Count
+        _cellValues(5) = ValueFormatter.FormatValue(_columns(SelectedIndex).Diff.Mean, FileName)
+        _cellValues(6) = ValueFormatter.FormatValue(_columns(SelectedIndex).Diff.StdDev, VariableName)
+        _cellValues(7) = ValueFormatter.FormatValue(_columns(SelectedIndex).Diff.StdError, VariableName)
         ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), 0, _cellValues(3), 0, _cellValues(4), Offset2, _cellValues(5), Offset2, _cellValues(6), Offset2, _cellValues(7), Offset2, HeData)
 
         SelectedIndex = 1
@@ -113,10 +113,10 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         _cellValues(2) = StringTable.GetString(553682)
         _cellValues(3) = _columns(1).Name + StringTable.GetString(433444) _
             + _columns(2).Name
-        _cellValues(4) = _columns(SelectedIndex).InteractionOnly.Count
-        _cellValues(5) = ValueFormatter.FormatValue(_columns(SelectedIndex).InteractionOnly.Mean, FileName)
-        _cellValues(6) = ValueFormatter.FormatValue(_columns(SelectedIndex).InteractionOnly.StdDev, VariableName)
-        _cellValues(7) = ValueFormatter.FormatValue(_columns(SelectedIndex).InteractionOnly.StdError, VariableName)
+        _cellValues(4) = _columns(SelectedIndex).Total.Count
+        _cellValues(5) = ValueFormatter.FormatValue(_columns(SelectedIndex).Total.Mean, FileName)
+        _cellValues(6) = ValueFormatter.FormatValue(_columns(SelectedIndex).Total.StdDev, VariableName)
+        _cellValues(7) = ValueFormatter.FormatValue(_columns(SelectedIndex).Total.StdError, VariableName)
         ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), 0, _cellValues(3), 0, _cellValues(4), Offset2, _cellValues(5), Offset2, _cellValues(6), Offset2, _cellValues(7), Offset2, HeData)
 
         SelectedIndex = 2
@@ -124,10 +124,10 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         _cellValues(1) = SelectedIndex
         _cellValues(2) = StringTable.GetString(553682)
         _cellValues(3) = _columns(1).Name + StringTable.GetString(433444) + _columns(2).Name
-        _cellValues(4) = _columns(SelectedIndex).Interaction.Count
-        _cellValues(5) = ValueFormatter.FormatValue(_columns(SelectedIndex).InteractionOnly.Mean, FileName)
-        _cellValues(6) = ValueFormatter.FormatValue(_columns(SelectedIndex).InteractionOnly.StdDev, VariableName)
-        _cellValues(7) = ValueFormatter.FormatValue(_columns(SelectedIndex).InteractionOnly.StdError, VariableName)
+        _cellValues(4) = _columns(SelectedIndex).Diff.Count
+        _cellValues(5) = ValueFormatter.FormatValue(_columns(SelectedIndex).Total.Mean, FileName)
+        _cellValues(6) = ValueFormatter.FormatValue(_columns(SelectedIndex).Total.StdDev, VariableName)
+        _cellValues(7) = ValueFormatter.FormatValue(_columns(SelectedIndex).Total.StdError, VariableName)
         ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), 0, _cellValues(3), 0, _cellValues(4), Offset2, _cellValues(5), Offset2, _cellValues(6), Offset2, _cellValues(7), Offset2, HeData)
 
 
@@ -139,14 +139,14 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         _cellValues(3) = _columns(1).Name
         ' The count is a plain sum of both cells, for example 12 + 15 = 27. It is filled even when
         ' the means below are not averaged.
-        _cellValues(4) = _columns(1).Cells(1).Count + _columns(2).Cells(2).Count
+        _cellValues(4) = _columns(1).Values(1).Count + _columns(2).Values(2).Count
         ' The means are averaged only when neither equals -1.7E+308. Otherwise columns 5 to 7 stay
         ' empty from the ReDim.
-        If _columns(1).Cells(1).Mean <> -1.7E+308 And _columns(2).Cells(2).Mean <> -1.7E+308 Then
-            StatisticsHelpers.ComputePooledStandardError(_columns(1).Cells(1).Count, _columns(1).Cells(1).StdDev, _columns(2).Cells(2).Count, _columns(2).Cells(2).StdDev, AxisMax, ScaleStep)
+        If _columns(1).Values(1).Mean <> -1.7E+308 And _columns(2).Values(2).Mean <> -1.7E+308 Then
+            StatisticsHelpers.ComputePooledStandardError(_columns(1).Values(1).Count, _columns(1).Values(1).StdDev, _columns(2).Values(2).Count, _columns(2).Values(2).StdDev, AxisMax, ScaleStep)
             ' Unweighted average: means 4.0 and 6.0 give 5.0 whatever the two counts are. PValue
             ' is read again by the note at the end.
-            PValue = (_columns(1).Cells(1).Mean + _columns(2).Cells(2).Mean) / 2
+            PValue = (_columns(1).Values(1).Mean + _columns(2).Values(2).Mean) / 2
             _cellValues(5) = ValueFormatter.FormatValue(PValue, FileName)
             ' Column 6 is always given -1.7E+308 in the combined rows. Column 7 shows ScaleStep as
             ' left by the call above.
@@ -163,13 +163,13 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         _cellValues(1) = StringTable.GetString(198807)
         _cellValues(2) = StringTable.GetString(198807)
         _cellValues(3) = _columns(2).Name
-        _cellValues(4) = _columns(1).Cells(2).Count + _columns(2).Cells(1).Count
+        _cellValues(4) = _columns(1).Values(2).Count + _columns(2).Values(1).Count
         ' Same rule as the row above, for the other diagonal pair: column 1 cell 2 with column 2
         ' cell 1.
-        If _columns(1).Cells(2).Mean <> -1.7E+308 And _columns(2).Cells(1).Mean <> -1.7E+308 Then
-            CriticalValue = (_columns(1).Cells(2).Mean + _columns(2).Cells(1).Mean) / 2
+        If _columns(1).Values(2).Mean <> -1.7E+308 And _columns(2).Values(1).Mean <> -1.7E+308 Then
+            CriticalValue = (_columns(1).Values(2).Mean + _columns(2).Values(1).Mean) / 2
             _cellValues(5) = ValueFormatter.FormatValue(CriticalValue, FileName)
-            StatisticsHelpers.ComputePooledStandardError(_columns(1).Cells(2).Count, _columns(1).Cells(2).StdDev, _columns(2).Cells(1).Count, _columns(2).Cells(1).StdDev, AxisMax, ScaleStep)
+            StatisticsHelpers.ComputePooledStandardError(_columns(1).Values(2).Count, _columns(1).Values(2).StdDev, _columns(2).Values(1).Count, _columns(2).Values(1).StdDev, AxisMax, ScaleStep)
             _cellValues(6) = ValueFormatter.FormatValue(-1.7E+308, VariableName)
             _cellValues(7) = ValueFormatter.FormatValue(ScaleStep, VariableName)
         Else
@@ -185,9 +185,9 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         _cellValues(1) = StringTable.GetString(28070)
         _cellValues(2) = StringTable.GetString(198807)
         _cellValues(3) = StringTable.GetString(198807)
-        _cellValues(4) = _columns(1).Cells(1).Count + _columns(1).Cells(2).Count
-        If _columns(1).Cells(1).Mean <> -1.7E+308 And _columns(1).Cells(2).Mean <> -1.7E+308 Then
-            _cellValues(5) = ValueFormatter.FormatValue((_columns(1).Cells(1).Mean + _columns(1).Cells(2).Mean) / 2, FileName)
+        _cellValues(4) = _columns(1).Values(1).Count + _columns(1).Values(2).Count
+        If _columns(1).Values(1).Mean <> -1.7E+308 And _columns(1).Values(2).Mean <> -1.7E+308 Then
+            _cellValues(5) = ValueFormatter.FormatValue((_columns(1).Values(1).Mean + _columns(1).Values(2).Mean) / 2, FileName)
             _cellValues(6) = ValueFormatter.FormatValue(-1.7E+308, VariableName)
             _cellValues(7) = ValueFormatter.FormatValue(-1.7E+308, VariableName)
         End If
@@ -198,9 +198,9 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         _cellValues(1) = StringTable.GetString(20296)
         _cellValues(2) = StringTable.GetString(198807)
         _cellValues(3) = StringTable.GetString(198807)
-        _cellValues(4) = _columns(2).Cells(1).Count + _columns(2).Cells(2).Count
-        If _columns(2).Cells(1).Mean <> -1.7E+308 And _columns(2).Cells(2).Mean <> -1.7E+308 Then
-            _cellValues(5) = ValueFormatter.FormatValue((_columns(2).Cells(1).Mean + _columns(2).Cells(2).Mean) / 2, FileName)
+        _cellValues(4) = _columns(2).Values(1).Count + _columns(2).Values(2).Count
+        If _columns(2).Values(1).Mean <> -1.7E+308 And _columns(2).Values(2).Mean <> -1.7E+308 Then
+            _cellValues(5) = ValueFormatter.FormatValue((_columns(2).Values(1).Mean + _columns(2).Values(2).Mean) / 2, FileName)
             _cellValues(6) = ValueFormatter.FormatValue(-1.7E+308, VariableName)
             _cellValues(7) = ValueFormatter.FormatValue(-1.7E+308, VariableName)
         End If
@@ -212,10 +212,10 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         _cellValues(1) = StringTable.GetString(198807)
         _cellValues(2) = StringTable.GetString(28070)
         _cellValues(3) = StringTable.GetString(198807)
-        _cellValues(4) = _columns(1).Cells(1).Count + _columns(2).Cells(1).Count
-        If _columns(1).Cells(1).Mean <> -1.7E+308 And _columns(2).Cells(1).Mean <> -1.7E+308 Then
-            StatisticsHelpers.ComputePooledStandardError(_columns(1).Cells(1).Count, _columns(1).Cells(1).StdDev, _columns(2).Cells(1).Count, _columns(2).Cells(1).StdDev, AxisMax, ScaleStep)
-            _cellValues(5) = ValueFormatter.FormatValue((_columns(1).Cells(1).Mean + _columns(2).Cells(1).Mean) / 2, FileName)
+        _cellValues(4) = _columns(1).Values(1).Count + _columns(2).Values(1).Count
+        If _columns(1).Values(1).Mean <> -1.7E+308 And _columns(2).Values(1).Mean <> -1.7E+308 Then
+            StatisticsHelpers.ComputePooledStandardError(_columns(1).Values(1).Count, _columns(1).Values(1).StdDev, _columns(2).Values(1).Count, _columns(2).Values(1).StdDev, AxisMax, ScaleStep)
+            _cellValues(5) = ValueFormatter.FormatValue((_columns(1).Values(1).Mean + _columns(2).Values(1).Mean) / 2, FileName)
             _cellValues(6) = ValueFormatter.FormatValue(-1.7E+308, VariableName)
             _cellValues(7) = ValueFormatter.FormatValue(ScaleStep, VariableName)
         End If
@@ -225,10 +225,10 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         _cellValues(1) = StringTable.GetString(198807)
         _cellValues(2) = StringTable.GetString(20296)
         _cellValues(3) = StringTable.GetString(198807)
-        _cellValues(4) = _columns(1).Cells(2).Count + _columns(2).Cells(2).Count
-        If _columns(1).Cells(2).Mean <> -1.7E+308 And _columns(2).Cells(2).Mean <> -1.7E+308 Then
-            StatisticsHelpers.ComputePooledStandardError(_columns(1).Cells(2).Count, _columns(1).Cells(2).StdDev, _columns(2).Cells(2).Count, _columns(2).Cells(2).StdDev, AxisMax, ScaleStep)
-            _cellValues(5) = ValueFormatter.FormatValue((_columns(1).Cells(2).Mean + _columns(2).Cells(2).Mean) / 2, FileName)
+        _cellValues(4) = _columns(1).Values(2).Count + _columns(2).Values(2).Count
+        If _columns(1).Values(2).Mean <> -1.7E+308 And _columns(2).Values(2).Mean <> -1.7E+308 Then
+            StatisticsHelpers.ComputePooledStandardError(_columns(1).Values(2).Count, _columns(1).Values(2).StdDev, _columns(2).Values(2).Count, _columns(2).Values(2).StdDev, AxisMax, ScaleStep)
+            _cellValues(5) = ValueFormatter.FormatValue((_columns(1).Values(2).Mean + _columns(2).Values(2).Mean) / 2, FileName)
             _cellValues(6) = ValueFormatter.FormatValue(-1.7E+308, VariableName)
             _cellValues(7) = ValueFormatter.FormatValue(ScaleStep, VariableName)
         End If
@@ -237,8 +237,8 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         ' The note is written only when both columns have a positive interaction count and Chi is
         ' nonzero. That is the same Chi test that widened the page at the start. `And` evaluates
         ' all three conditions.
-        If _columns(1).Interaction.Count > 0 And
-                 _columns(2).Interaction.Count > 0 And
+        If _columns(1).Diff.Count > 0 And
+                 _columns(2).Diff.Count > 0 And
                  Chi <> 0 Then
             ' Categories is sized 0 to 1, and only index 1 holds the note text. The WriteTable
             ' call passes 1 as both its start and its count.

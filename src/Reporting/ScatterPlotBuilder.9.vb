@@ -36,7 +36,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
 
         ReportPrinter.ApplyFormatting(HeData, 0, 0)
 
-        _centerX = (_columns(1).ColumnItem(1).BoundsRecord + _columns(2).ColumnItem(2).BoundsRecord) / 2
+        _centerX = (_columns(1).Values(1).Mean + _columns(2).Values(2).Mean) / 2
 
         ' With DegreesOfFreedom set, Tolerance and LowerBound are percents of the reference mean
         ' and are turned into absolute differences. Otherwise they are used as absolute
@@ -98,20 +98,20 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
             _cellValues(4), Offset2, _cellValues(5), Offset2, _cellValues(6), Offset2, HeData)
 
         ' Example: 12 subjects in each column gives (1/12 + 1/12) / 4 = 1/24.
-        Omega = (1 / _columns(1).ColumnItem(1).Count + 1 / _columns(2).ColumnItem(1).Count) / 4
+        Omega = (1 / _columns(1).Values(1).Count + 1 / _columns(2).Values(1).Count) / 4
 
-        Alpha = (_columns(1).ColumnItem(1).BoundsRecord + _columns(2).ColumnItem(2).BoundsRecord) / 2
+        Alpha = (_columns(1).Values(1).Mean + _columns(2).Values(2).Mean) / 2
 
-        Beta = (_columns(1).ColumnItem(2).BoundsRecord + _columns(2).ColumnItem(1).BoundsRecord) / 2
+        Beta = (_columns(1).Values(2).Mean + _columns(2).Values(1).Mean) / 2
 
         ' Pooled degrees of freedom n1 + n2 - 2. It divides the three pooled sums below.
-        Threshold = _columns(1).ColumnItem(1).Count + _columns(2).ColumnItem(1).Count - 2
+        Threshold = _columns(1).Values(1).Count + _columns(2).Values(1).Count - 2
 
-        Quantile2 = (_columns(1).ColumnItem(1).SumSquaresX + _columns(2).ColumnItem(1).SumSquaresY) / Threshold
+        Quantile2 = (_columns(1).Values(1).CrossSumX + _columns(2).Values(1).CrossSumY) / Threshold
 
-        Gamma = (_columns(2).ColumnItem(1).SumSquaresY + _columns(1).ColumnItem(1).SumSquaresX) / Threshold
+        Gamma = (_columns(2).Values(1).CrossSumX + _columns(1).Values(1).CrossSumY) / Threshold
 
-        InterquartileRange = (_columns(2).ColumnItem(1).SumCrossProducts + _columns(1).ColumnItem(1).SumCrossProducts) / Threshold
+        InterquartileRange = (_columns(2).Values(1).CrossSum + _columns(1).Values(1).CrossSum) / Threshold
 
         Zeta = NormalDistribution.Difference(1 - _currentValue, Threshold)
 

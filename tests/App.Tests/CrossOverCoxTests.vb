@@ -14,7 +14,7 @@ Public Class CrossOverCoxTests
 
     ''' <summary>Runs a cross-over panel with only the sections kept on switched on.</summary>
     Private Shared Function RunCrossOver(ByVal item As Func(Of FENBEFEN.PassForm, ToolStripMenuItem), ByVal id As Integer, ByVal keep() As Integer, ByVal setup As Action(Of FENBEFEN.PanelFrm)) As String
-        Dim report = MultivariateTests.RunFromNavigator(CrossOverRows, item, id,
+        Return MultivariateTests.RunFromNavigator(CrossOverRows, item, id,
             Sub(p)
                 p.Textbox1(1).Text = "1"
                 p.Textbox1(2).Text = "2"
@@ -28,7 +28,6 @@ Public Class CrossOverCoxTests
                 Next
                 setup(p)
             End Sub)
-        Return report
     End Function
 
     ''' <summary>
@@ -73,11 +72,13 @@ Public Class CrossOverCoxTests
 
     ''' <summary>
     ''' Equivalence (417) within -5 and 5: the 90% limits 2.75 -+ 1.943180 * 0.559017 = 1.663729
-    ''' and 3.836271; Westlake's symmetric limit 3.554908 (k1 + k2 = 2 (11.25 - 14) / 0.559017).
+    ''' and 3.836271; Westlake's symmetric limit 3.554908 (k1 + k2 = 2 (11.25 - 14) / 0.559017);
+    ''' Fieller's 90% limits of the ratio 14 / 11.25 (Saa 7 / 6, Sbb 10 / 6, Sab 1 / 6), 114.2116%
+    ''' and 135.6401%.
     ''' </summary>
     <Fact>
     Public Sub CrossOverEquivalenceLimits()
-        Dim report = RunCrossOver(Function(n) n.P_417_CrossOverEq, 417, {14},
+        Dim report = RunCrossOver(Function(n) n.P_417_CrossOverEq, 417, {14, 36},
             Sub(p)
                 p.Combobox1(6).Text = "5"
                 p.Combobox1(28).Text = ""
@@ -86,6 +87,8 @@ Public Class CrossOverCoxTests
         ReportRun.AssertShows(report, 1.66373, 0.00001)
         ReportRun.AssertShows(report, 3.83627, 0.00001)
         ReportRun.AssertShows(report, 3.55491, 0.00001)
+        ReportRun.AssertShows(report, 114.2116, 0.0001)
+        ReportRun.AssertShows(report, 135.6401, 0.0001)
     End Sub
 
 End Class
