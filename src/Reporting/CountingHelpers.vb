@@ -9,12 +9,12 @@ Partial Friend NotInheritable Class CountingHelpers
     ''' Sections of a runs report, in the order they are written.
     ''' </summary>
     Public Enum ColumnIndex
-        Title = 0
-        Detail = 1
-        Subtotal = 2
-        Summary2 = 3
-        Note = 4
-        Footer = 5
+        Title = 1
+        Detail = 2
+        Subtotal = 3
+        Summary2 = 4
+        Note = 5
+        Footer = 6
     End Enum
 
     ''' <summary>

@@ -141,7 +141,7 @@ Partial Friend NotInheritable Class ReportBuilder26
 
         For item As CountingHelpers.ColumnIndex = CountingHelpers.ColumnIndex.Title To CountingHelpers.ColumnIndex.Subtotal
             With _variableRecords(item)
-                If .ShowFlag <> 0 Then
+                If .Selected <> 0 Then
                     .Count = _statistics.TotalCount
                     ' The clone gives each record its own array, so later changes to
                     ' _statistics.GroupCounts do not reach it.
@@ -180,7 +180,7 @@ Partial Friend NotInheritable Class ReportBuilder26
 
         For upDownItem As CountingHelpers.ColumnIndex = CountingHelpers.ColumnIndex.Summary2 To CountingHelpers.ColumnIndex.Footer
             With _variableRecords(upDownItem)
-                If .ShowFlag <> 0 Then
+                If .Selected <> 0 Then
                     .Count = _statistics.DirectionCount
                     .ExpectedRuns = _statistics.UpDownExpectedRuns
                     .MinimumRuns = _statistics.UpDownMinimumRuns

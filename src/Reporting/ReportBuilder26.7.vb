@@ -3,8 +3,8 @@ Partial Friend NotInheritable Class ReportBuilder26
 
     ''' <summary>
     ''' Writes one report section for the given result group: a title, then either a note or a table
-    ''' with three probability rows. Level values are listed after the table for Detail and
-    ''' Subtotal.
+    ''' with three probability rows. Category counts past the first two are listed after the table
+    ''' for Detail and Subtotal.
     ''' </summary>
     Private Sub RenderSection(ByVal senario As CountingHelpers.ColumnIndex)
 
@@ -24,7 +24,7 @@ Partial Friend NotInheritable Class ReportBuilder26
                 Case CountingHelpers.ColumnIndex.Detail, CountingHelpers.ColumnIndex.Subtotal
 
 
-                    If .LevelCount > 2 Then ReportSettings.PageLayout.OutputWidth = ReportSettings.PageLayout.OutputWidth + 3
+                    If .CategoryCount > 2 Then ReportSettings.PageLayout.OutputWidth = ReportSettings.PageLayout.OutputWidth + 3
 
                 Case CountingHelpers.ColumnIndex.Summary2
 
@@ -91,11 +91,11 @@ Partial Friend NotInheritable Class ReportBuilder26
             ' This test comes before the upper limit test. A Summary2 group with more than 25
             ' values gets this note even when it is also over _upperLimit. Both note branches skip
             ' the table.
-            If (senario = CountingHelpers.ColumnIndex.Summary2) And .ValueCount > 25 Then
+            If (senario = CountingHelpers.ColumnIndex.Summary2) And .Count > 25 Then
 
                 ReportPrinter.WriteBlankLine(_reportDocument) : ReportPrinter.WriteCells(StringTable.GetString(1287685), 0, _reportDocument)
 
-            ElseIf ((senario = CountingHelpers.ColumnIndex.Title) Or (senario = CountingHelpers.ColumnIndex.Summary2)) And .ValueCount > _upperLimit Then
+            ElseIf ((senario = CountingHelpers.ColumnIndex.Title) Or (senario = CountingHelpers.ColumnIndex.Summary2)) And .Count > _upperLimit Then
 
                 ReportPrinter.WriteBlankLine(_reportDocument) : ReportPrinter.WriteCells(StringTable.GetString(1287804) & CStr(_upperLimit) & StringTable.GetString(1287915), 0, _reportDocument)
 
@@ -111,13 +111,13 @@ Partial Friend NotInheritable Class ReportBuilder26
 
                     Case CountingHelpers.ColumnIndex.Title
 
-                        ' Cells 2 and 3 hold the first two level values. Only Title, Detail and
+                        ' Cells 2 and 3 hold the first two category counts. Only Title, Detail and
                         ' Subtotal show them.
-                        ReportPrinter.ApplyTabStops(_rulers(2), _reportDocument) : ReportPrinter.WriteRow(StringTable.GetString(340985), 0, StringTable.GetString(119935), 0, StringTable.GetString(119935), 0, StringTable.GetString(50054), 0, StringTable.GetString(553682), 0, StringTable.GetString(553478), 0, StringTable.GetString(892831), 0, _reportDocument) : ReportPrinter.WriteRow(StringTable.GetString(797597), 0, StringTable.GetString(119935), 0, StringTable.GetString(119935), 0, StringTable.GetString(50054), 0, StringTable.GetString(1288120), 0, StringTable.GetString(892861), 0, StringTable.GetString(796544), 0, _reportDocument) : ReportPrinter.WriteRow(StringTable.GetString(1288131), 0, StringTable.GetString(1288154), 0, StringTable.GetString(1288159), 0, StringTable.GetString(759762), 0, StringTable.GetString(1288164), 0, StringTable.GetString(799963), 0, StringTable.GetString(913744) & _lowerLimit & StringTable.GetString(233983), 0, _reportDocument) : _cellBuffer(2) = ValueFormatter.FormatValue(.Levels(1), 0) : _cellBuffer(3) = ValueFormatter.FormatValue(.Levels(2), 0)
+                        ReportPrinter.ApplyTabStops(_rulers(2), _reportDocument) : ReportPrinter.WriteRow(StringTable.GetString(340985), 0, StringTable.GetString(119935), 0, StringTable.GetString(119935), 0, StringTable.GetString(50054), 0, StringTable.GetString(553682), 0, StringTable.GetString(553478), 0, StringTable.GetString(892831), 0, _reportDocument) : ReportPrinter.WriteRow(StringTable.GetString(797597), 0, StringTable.GetString(119935), 0, StringTable.GetString(119935), 0, StringTable.GetString(50054), 0, StringTable.GetString(1288120), 0, StringTable.GetString(892861), 0, StringTable.GetString(796544), 0, _reportDocument) : ReportPrinter.WriteRow(StringTable.GetString(1288131), 0, StringTable.GetString(1288154), 0, StringTable.GetString(1288159), 0, StringTable.GetString(759762), 0, StringTable.GetString(1288164), 0, StringTable.GetString(799963), 0, StringTable.GetString(913744) & _lowerLimit & StringTable.GetString(233983), 0, _reportDocument) : _cellBuffer(2) = ValueFormatter.FormatValue(.CategoryCounts(1), 0) : _cellBuffer(3) = ValueFormatter.FormatValue(.CategoryCounts(2), 0)
 
                     Case CountingHelpers.ColumnIndex.Detail, CountingHelpers.ColumnIndex.Subtotal
 
-                        ReportPrinter.ApplyTabStops(_rulers(3), _reportDocument) : ReportPrinter.Invoke(StringTable.GetString(340985), 0, StringTable.GetString(119935), 0, StringTable.GetString(119935), 0, StringTable.GetString(50054), 0, StringTable.GetString(553682), 0, StringTable.GetString(119935), 0, StringTable.GetString(50054), 0, StringTable.GetString(553478), 0, StringTable.GetString(892831), 0, _reportDocument) : ReportPrinter.Invoke(StringTable.GetString(797597), 0, StringTable.GetString(119935), 0, StringTable.GetString(119935), 0, StringTable.GetString(50054), 0, StringTable.GetString(1288120), 0, StringTable.GetString(119935), 0, StringTable.GetString(50054), 0, StringTable.GetString(892861), 0, StringTable.GetString(796544), 0, _reportDocument) : ReportPrinter.Invoke(StringTable.GetString(1288131), 0, StringTable.GetString(1288154), 0, StringTable.GetString(1288159), 0, StringTable.GetString(759762), 0, StringTable.GetString(1288164), 0, StringTable.GetString(337401), 0, StringTable.GetString(387208), 0, StringTable.GetString(799963), 0, StringTable.GetString(913744) & _lowerLimit & StringTable.GetString(233983), 0, _reportDocument) : _cellBuffer(2) = ValueFormatter.FormatValue(.Levels(1), 0) : _cellBuffer(3) = ValueFormatter.FormatValue(.Levels(2), 0)
+                        ReportPrinter.ApplyTabStops(_rulers(3), _reportDocument) : ReportPrinter.Invoke(StringTable.GetString(340985), 0, StringTable.GetString(119935), 0, StringTable.GetString(119935), 0, StringTable.GetString(50054), 0, StringTable.GetString(553682), 0, StringTable.GetString(119935), 0, StringTable.GetString(50054), 0, StringTable.GetString(553478), 0, StringTable.GetString(892831), 0, _reportDocument) : ReportPrinter.Invoke(StringTable.GetString(797597), 0, StringTable.GetString(119935), 0, StringTable.GetString(119935), 0, StringTable.GetString(50054), 0, StringTable.GetString(1288120), 0, StringTable.GetString(119935), 0, StringTable.GetString(50054), 0, StringTable.GetString(892861), 0, StringTable.GetString(796544), 0, _reportDocument) : ReportPrinter.Invoke(StringTable.GetString(1288131), 0, StringTable.GetString(1288154), 0, StringTable.GetString(1288159), 0, StringTable.GetString(759762), 0, StringTable.GetString(1288164), 0, StringTable.GetString(337401), 0, StringTable.GetString(387208), 0, StringTable.GetString(799963), 0, StringTable.GetString(913744) & _lowerLimit & StringTable.GetString(233983), 0, _reportDocument) : _cellBuffer(2) = ValueFormatter.FormatValue(.CategoryCounts(1), 0) : _cellBuffer(3) = ValueFormatter.FormatValue(.CategoryCounts(2), 0)
 
                     Case CountingHelpers.ColumnIndex.Summary2
 
@@ -131,7 +131,7 @@ Partial Friend NotInheritable Class ReportBuilder26
 
                 ' Cells 4 to 8 are shared by every table layout. Each layout picks the columns it
                 ' prints.
-                ReportPrinter.ApplyFormatting(_reportDocument, 0, 0) : _cellBuffer(4) = ValueFormatter.FormatValue(.ValueCount, 0) : _cellBuffer(5) = ValueFormatter.FormatValue(.OtherCount, 0) : _cellBuffer(6) = ValueFormatter.FormatValue(.Percent, _percentFormat) : _cellBuffer(7) = ValueFormatter.FormatValue(.Mean, _decimalFormat) : _cellBuffer(8) = ValueFormatter.FormatValue(.Probability1, _rangeFormat)
+                ReportPrinter.ApplyFormatting(_reportDocument, 0, 0) : _cellBuffer(4) = ValueFormatter.FormatValue(.Count, 0) : _cellBuffer(5) = ValueFormatter.FormatValue(.RunCount, 0) : _cellBuffer(6) = ValueFormatter.FormatValue(.Percent, _percentFormat) : _cellBuffer(7) = ValueFormatter.FormatValue(.Mean, _decimalFormat) : _cellBuffer(8) = ValueFormatter.FormatValue(.Probability1, _rangeFormat)
 
                 ' The value -1.7E+308 in Probability1 leaves the mark empty instead of comparing
                 ' it. A probability below _lowerLimit gets the first mark string, anything else
@@ -164,26 +164,26 @@ Partial Friend NotInheritable Class ReportBuilder26
 
                         ' Levels 1 and 2 are already in the table. This list covers levels 3 to 10
                         ' on one line and 11 to 20 on a second.
-                        If .LevelCount > 2 Then
+                        If .CategoryCount > 2 Then
 
                             ' tmp1 is reused for the second line. It is reset here so that line is
                             ' skipped when there are at most 10 levels.
                             temp = StringTable.GetString(1288288) : tmp1 = ""
 
-                            For i = 3 To Math.Min(.LevelCount, 10)
+                            For i = 3 To Math.Min(.CategoryCount, 10)
                                 ' A separator follows every entry but the last. After level 10 it
                                 ' is also added when a second line follows. For example, with 12
                                 ' levels, the first line lists 3 to 10, each followed by a
                                 ' separator, and the second lists 11 and 12 with a separator only
                                 ' after 11.
-                                temp = temp & StringTable.GetString(191240) & i & StringTable.GetString(231553) & .Levels(i) & If((i < Math.Min(.LevelCount, 10)) Or (Math.Min(.LevelCount, 10) < Math.Min(.LevelCount, 20)), StringTable.GetString(191313), "")
+                                temp = temp & StringTable.GetString(191240) & i & StringTable.GetString(231553) & .CategoryCounts(i) & If((i < Math.Min(.CategoryCount, 10)) Or (Math.Min(.CategoryCount, 10) < Math.Min(.CategoryCount, 20)), StringTable.GetString(191313), "")
                             Next
-                            For i = 11 To Math.Min(.LevelCount, 20)
-                                tmp1 = tmp1 & StringTable.GetString(191240) & i & StringTable.GetString(231553) & .Levels(i) & If(i < Math.Min(.LevelCount, 20), StringTable.GetString(191313), "")
+                            For i = 11 To Math.Min(.CategoryCount, 20)
+                                tmp1 = tmp1 & StringTable.GetString(191240) & i & StringTable.GetString(231553) & .CategoryCounts(i) & If(i < Math.Min(.CategoryCount, 20), StringTable.GetString(191313), "")
                             Next
                             ' More than 20 levels adds a closing string; levels past 20 are not
                             ' listed.
-                            If .LevelCount > Math.Min(.LevelCount, 20) Then tmp1 = tmp1 & StringTable.GetString(1288343)
+                            If .CategoryCount > Math.Min(.CategoryCount, 20) Then tmp1 = tmp1 & StringTable.GetString(1288343)
 
                             ReportPrinter.WriteBlankLine(_reportDocument) : ReportPrinter.WriteCells(temp, 0, _reportDocument) : If tmp1 <> "" Then ReportPrinter.WriteCells(tmp1, 0, _reportDocument)
 
