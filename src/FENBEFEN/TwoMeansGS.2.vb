@@ -36,6 +36,7 @@ Namespace FENBEFEN
             ReDim _factors(5)
             ReDim _grid(1, 1)
             ReDim _sectionLists(1)
+            ReportPrinter.SetStandardRulers(_rulers, 9)
 
             _meanFormat = ValueFormatter.GetFormat(PlotTemplates(151).ParagraphValues(0), ResultCode)
             PValueFormat = ValueFormatter.GetFormat(PlotTemplates(153).ParagraphValues(0), ResultCode)
@@ -209,7 +210,7 @@ Namespace FENBEFEN
             Alignment = CInt(PlotTemplates(78).ParagraphValues(0))
             Anchor = CInt(PlotTemplates(75).ParagraphValues(0))
             Limit = CInt(PlotTemplates(103).ParagraphValues(0))
-            InputKind = PlotTemplates(122).ParagraphValues(0)
+            InputKind = Val(PlotTemplates(122).ParagraphValues(0))
             _hypoValue = MathHelper.ParseValue(PlotTemplates(69).ParagraphValues(0))
 
             ResultCode = 0

@@ -486,7 +486,7 @@ Partial Module BoundsSolver
         End Select
         Dim efficacySide As Integer = If(alternative = 1, 0, 1)
         bound.TestDirection = If(kind = 0 OrElse kind = 3, efficacySide, 1 - efficacySide)
-        bound.KeepOverlapped = CInt(MathHelper.ParseValue(CStr(keep.ParagraphValues(0))))
+        bound.KeepOverlapped = CInt(MathHelper.ParseValue(CStr(keep.ParagraphValues?(0))))
         Allocate(bound, numStages)
 
         StringSplitter.SplitNumbers(Trim(CStr(skipped.ParagraphValues(0))), separator, 1, numStages - 1, count, values, errorText)

@@ -32,4 +32,37 @@ Public Class MiscJobTests
         ReportRun.AssertShows(report, 0.027844, 0.000001)
     End Sub
 
+    ''' <summary>
+    ''' Two-means group sequential design (400), two-sided at 0.05 with the O'Brien-Fleming
+    ''' boundary c / sqrt(t) at two equally spaced looks: c 1.977431 solved with the bivariate
+    ''' normal (correlation sqrt 0.5, scipy), so nominal levels 2 (1 - Phi(c / sqrt 0.5)) 0.005166
+    ''' and 2 (1 - Phi(c)) 0.047993; maximum information 1 / (1/8 + 1/8) = 4 for 8 a group with
+    ''' sigma 1. Looks of the data in C3, groups in C2, values in C1.
+    ''' </summary>
+    <Fact>
+    Public Sub TwoMeansGroupSequentialBounds()
+        Dim rows()() As String = {({"5", "1", "1"}), ({"7", "1", "1"}), ({"6", "1", "1"}), ({"8", "1", "1"}), ({"3", "2", "1"}), ({"4", "2", "1"}), ({"5", "2", "1"}), ({"2", "2", "1"}),
+                                  ({"9", "1", "2"}), ({"6", "1", "2"}), ({"7", "1", "2"}), ({"8", "1", "2"}), ({"4", "2", "2"}), ({"3", "2", "2"}), ({"5", "2", "2"}), ({"6", "2", "2"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_400_TTest2GS_1, 400,
+            Sub(p)
+                ClearHidden(p)
+                p.Textbox1(63).Text = "1"
+                p.Textbox1(126).Text = "2"
+                p.Textbox1(121).Text = "3"
+                p.Combobox1(54).Text = "2"
+                p.Combobox1(70).Text = "0.05"
+                p.Textbox1(69).Text = "2"
+                p.Textbox1(114).Text = "1"
+                p.Textbox1(115).Text = "1"
+                p.Textbox1(116).Text = "8"
+                p.Textbox1(117).Text = "8"
+                ' The design and boundary lists' items are hidden: two-sided design, O'Brien-Fleming.
+                p.ControlDefs(41).Values(0) = 1
+                p.ControlDefs(85).Values(0) = 1
+            End Sub)
+        ReportRun.AssertShows(report, 0.005166, 0.000001)
+        ReportRun.AssertShows(report, 0.047993, 0.000001)
+        ReportRun.AssertShows(report, 4, 0.000001)
+    End Sub
+
 End Class
