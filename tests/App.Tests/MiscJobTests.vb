@@ -65,4 +65,41 @@ Public Class MiscJobTests
         ReportRun.AssertShows(report, 4, 0.000001)
     End Sub
 
+    ''' <summary>
+    ''' Reference intervals (356) of C1 on C2 with the single linear model: the mean by least
+    ''' squares, 1.013333 + 2.00303 x (t 6.6318 and 81.3388 on 8 df), and the spread model, the
+    ''' absolute residuals times sqrt(pi / 2) on x, 0.1323702 + 0.01786174 x (t 2.0631, 1.7274),
+    ''' worked with numpy. The plots are switched off (a metafile cannot be read back here).
+    ''' </summary>
+    <Fact>
+    Public Sub ReferenceIntervalModelsOnX()
+        Dim rows()() As String = {({"3.1", "1"}), ({"4.9", "2"}), ({"7.2", "3"}), ({"8.8", "4"}), ({"11.1", "5"}), ({"13.2", "6"}), ({"14.7", "7"}), ({"17.3", "8"}), ({"18.8", "9"}), ({"21.2", "10"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_356_RefInt, 356,
+            Sub(p)
+                ClearHidden(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(3).Text = "2"
+                ' The model list's items are hidden: one model, its terms as the panel checks them.
+                p.ControlDefs(45).Values(0) = 1
+                p.Combobox1(46).Text = "0.001"
+                p.Textbox1(47).Text = "10"
+                p.Textbox1(48).Text = "0.1"
+                p.Textbox1(49).Text = "0"
+                p.Combobox1(50).Text = "100"
+                p.Combobox1(51).Text = "0"
+                p.Combobox1(66).Text = "2.5 97.5"
+                p.Combobox1(35).Text = "2.5"
+                p.Combobox1(36).Text = "97.5"
+                For Each box As Integer In {59, 60, 107, 90, 87, 88, 89, 91}
+                    p.Checkbox1(box).CheckState = CheckState.Unchecked
+                Next
+            End Sub)
+        ReportRun.AssertShows(report, 1.013333, 0.000001)
+        ReportRun.AssertShows(report, 2.00303, 0.000001)
+        ReportRun.AssertShows(report, 81.3388, 0.0001)
+        ReportRun.AssertShows(report, 0.1323702, 0.0000001)
+        ReportRun.AssertShows(report, 0.01786174, 0.00000001)
+        ReportRun.AssertShows(report, 2.0631, 0.0001)
+    End Sub
+
 End Class
