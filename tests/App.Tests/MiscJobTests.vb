@@ -1,0 +1,105 @@
+Imports Reporting
+
+''' <summary>
+''' Assorted procedures run as a user runs them: data typed into the sheet, the panel opened from
+''' the navigator's menu item, its fields set (hidden default texts replaced), Run, and the report
+''' read back against values worked independently (python3 / by hand).
+''' </summary>
+Public Class MiscJobTests
+
+    ''' <summary>Every text box and combo box still showing a hidden default text is cleared.</summary>
+    Private Shared Sub ClearHidden(ByVal p As FENBEFEN.PanelFrm)
+        For Each box As Control In p.Textbox1.Cast(Of Control).Concat(p.Combobox1.Cast(Of Control))
+            If box IsNot Nothing AndAlso box.Text.StartsWith("['") Then box.Text = ""
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Runs test (334) of 3 8 1 9 4 7 2 6 5 10 about its mean 5.5: ten runs of five above and five
+    ''' below, exact chance of ten or more 2/C(10,5) = 0.007937 (two-sided 0.015873); normal mean
+    ''' 6, variance 20/9, z 2.683282; nine runs up and down of ten values, as many or more in
+    ''' 2 * 50521 of the 10! orders (0.027844). The panel's layout is not in this build, so the
+    ''' builder is run as its Run item runs it, on the cells it reads.
+    ''' </summary>
+    <Fact>
+    Public Sub RunsAboveAndBelowTheMeanAndUpAndDown()
+        Dim rows()() As String = {({"3"}), ({"8"}), ({"1"}), ({"9"}), ({"4"}), ({"7"}), ({"2"}), ({"6"}), ({"5"}), ({"10"})}
+        Dim settings = ReportRun.Cells(1, 0, 2, "1", 3, 0, 8, 0, 9, 0, 10, 0, 30, 0, 11, 1, 12, 1, 13, 1, 14, 1, 15, 1, 16, 1, 17, 0.05, 18, 5000)
+        Dim report = ReportRun.Report(rows, Sub(panel) Call New ReportBuilder26().LoadLayout(334, settings, panel))
+        ReportRun.AssertShows(report, 0.007937, 0.000001)
+        ReportRun.AssertShows(report, 0.015873, 0.000001)
+        ReportRun.AssertShows(report, 2.683282, 0.000001)
+        ReportRun.AssertShows(report, 0.027844, 0.000001)
+    End Sub
+
+    ''' <summary>
+    ''' Two-means group sequential design (400), two-sided at 0.05 with the O'Brien-Fleming
+    ''' boundary c / sqrt(t) at two equally spaced looks: c 1.977431 solved with the bivariate
+    ''' normal (correlation sqrt 0.5, scipy), so nominal levels 2 (1 - Phi(c / sqrt 0.5)) 0.005166
+    ''' and 2 (1 - Phi(c)) 0.047993; maximum information 1 / (1/8 + 1/8) = 4 for 8 a group with
+    ''' sigma 1. Looks of the data in C3, groups in C2, values in C1.
+    ''' </summary>
+    <Fact>
+    Public Sub TwoMeansGroupSequentialBounds()
+        Dim rows()() As String = {({"5", "1", "1"}), ({"7", "1", "1"}), ({"6", "1", "1"}), ({"8", "1", "1"}), ({"3", "2", "1"}), ({"4", "2", "1"}), ({"5", "2", "1"}), ({"2", "2", "1"}),
+                                  ({"9", "1", "2"}), ({"6", "1", "2"}), ({"7", "1", "2"}), ({"8", "1", "2"}), ({"4", "2", "2"}), ({"3", "2", "2"}), ({"5", "2", "2"}), ({"6", "2", "2"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_400_TTest2GS_1, 400,
+            Sub(p)
+                ClearHidden(p)
+                p.Textbox1(63).Text = "1"
+                p.Textbox1(126).Text = "2"
+                p.Textbox1(121).Text = "3"
+                p.Combobox1(54).Text = "2"
+                p.Combobox1(70).Text = "0.05"
+                p.Textbox1(69).Text = "2"
+                p.Textbox1(114).Text = "1"
+                p.Textbox1(115).Text = "1"
+                p.Textbox1(116).Text = "8"
+                p.Textbox1(117).Text = "8"
+                ' The design and boundary lists' items are hidden: two-sided design, O'Brien-Fleming.
+                p.ControlDefs(41).Values(0) = 1
+                p.ControlDefs(85).Values(0) = 1
+            End Sub)
+        ReportRun.AssertShows(report, 0.005166, 0.000001)
+        ReportRun.AssertShows(report, 0.047993, 0.000001)
+        ReportRun.AssertShows(report, 4, 0.000001)
+    End Sub
+
+    ''' <summary>
+    ''' Reference intervals (356) of C1 on C2 with the single linear model: the mean by least
+    ''' squares, 1.013333 + 2.00303 x (t 6.6318 and 81.3388 on 8 df), and the spread model, the
+    ''' absolute residuals times sqrt(pi / 2) on x, 0.1323702 + 0.01786174 x (t 2.0631, 1.7274),
+    ''' worked with numpy. The plots are switched off (a metafile cannot be read back here).
+    ''' </summary>
+    <Fact>
+    Public Sub ReferenceIntervalModelsOnX()
+        Dim rows()() As String = {({"3.1", "1"}), ({"4.9", "2"}), ({"7.2", "3"}), ({"8.8", "4"}), ({"11.1", "5"}), ({"13.2", "6"}), ({"14.7", "7"}), ({"17.3", "8"}), ({"18.8", "9"}), ({"21.2", "10"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_356_RefInt, 356,
+            Sub(p)
+                ClearHidden(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(3).Text = "2"
+                ' The model list's items are hidden: one model, its terms as the panel checks them.
+                p.ControlDefs(45).Values(0) = 1
+                p.Combobox1(46).Text = "0.001"
+                p.Textbox1(47).Text = "10"
+                p.Textbox1(48).Text = "0.1"
+                p.Textbox1(49).Text = "0"
+                p.Combobox1(50).Text = "100"
+                p.Combobox1(51).Text = "0"
+                p.Combobox1(66).Text = "2.5 97.5"
+                p.Combobox1(35).Text = "2.5"
+                p.Combobox1(36).Text = "97.5"
+                For Each box As Integer In {59, 60, 107, 90, 87, 88, 89, 91}
+                    p.Checkbox1(box).CheckState = CheckState.Unchecked
+                Next
+            End Sub)
+        ReportRun.AssertShows(report, 1.013333, 0.000001)
+        ReportRun.AssertShows(report, 2.00303, 0.000001)
+        ReportRun.AssertShows(report, 81.3388, 0.0001)
+        ReportRun.AssertShows(report, 0.1323702, 0.0000001)
+        ReportRun.AssertShows(report, 0.01786174, 0.00000001)
+        ReportRun.AssertShows(report, 2.0631, 0.0001)
+    End Sub
+
+End Class
