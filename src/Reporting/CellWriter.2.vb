@@ -127,8 +127,9 @@ Partial Module CellWriter
         missingCount = 0
         For i As Integer = 1 To count
             vars(i).Row = row
-            values(vars(i).VarNo) = GetValue(vars(i))
-            If vars(i).IsMissing Then missingCount += 1
+            ' Variable 0 is a model's intercept: its constant column reads 1.
+            values(vars(i).VarNo) = If(vars(i).VarNo = 0, 1.0#, GetValue(vars(i)))
+            If vars(i).VarNo <> 0 AndAlso vars(i).IsMissing Then missingCount += 1
         Next
     End Sub
 

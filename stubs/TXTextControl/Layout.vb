@@ -249,7 +249,7 @@ Namespace TXTextControl
                             w = g.Fmt.Width(g.Ch)
                     End Select
                     If Not ended AndAlso x + w > right AndAlso j > k AndAlso g.Ch <> " "c Then
-                        If lastSpace >= k Then
+                        If lastSpace >= k AndAlso lastSpace + 1 < j Then
                             j = lastSpace + 1
                             x = xs(j - k)
                             xs.RemoveRange(j - k, xs.Count - (j - k))
