@@ -129,11 +129,11 @@ Partial Public NotInheritable Class ARIMA11
 		UpperBoundSeries = New Double(TotalLength) {}
 		LowerBoundSeries = New Double(TotalLength) {}
 		VarianceSeries = New Double(forecastLength) {}
-		VarianceSeries(0) = Sigma2
-		' The h-step variance adds Sigma2 times each squared MA term. It becomes a standard error
-		' only after the square-root loop.
+		VarianceSeries(0) = 0
+		' The h-step variance adds Sigma2 times the squared psi weights 0 to h - 1 (so one step
+		' ahead it is Sigma2). It becomes a standard error only after the square-root loop.
 		For Position = 1 To forecastLength
-			VarianceSeries(Position) = VarianceSeries(Position - 1) + Sigma2 * MaTerms(Position) * MaTerms(Position)
+			VarianceSeries(Position) = VarianceSeries(Position - 1) + Sigma2 * MaTerms(Position - 1) * MaTerms(Position - 1)
 		Next
 		ProgressReporter.DoEvents2()
 		For Position = 1 To forecastLength
