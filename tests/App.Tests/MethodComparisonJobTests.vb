@@ -1,0 +1,79 @@
+Imports Reporting
+
+''' <summary>
+''' Method comparison jobs whose panel layouts are absent from this build, run through their
+''' builders as the panel's Run would (plots off), on ten paired readings x (C1) and y (C2).
+''' </summary>
+Public Class MethodComparisonJobTests
+
+    Private Shared ReadOnly Pairs()() As String = {({"10.2", "10.0"}), ({"12.1", "12.8"}), ({"9.8", "9.1"}), ({"15.3", "15.9"}), ({"11.0", "11.5"}), ({"13.4", "12.6"}), ({"8.9", "9.3"}), ({"14.2", "13.5"}), ({"16.8", "17.9"}), ({"7.5", "7.9"})}
+
+    ''' <summary>
+    ''' Two-sample t test (316) of C1 against C2: means 11.92 and 12.05, pooled t -0.0946945 on 18
+    ''' df (p 0.9256037), 95% limits of the difference -0.13 -/+ 2.884221, Welch df 17.932728, worked
+    ''' with scipy.
+    ''' </summary>
+    <Fact>
+    Public Sub TwoSampleTTestOfTwoColumns()
+        ' Two columns (122 = 1), C1 and C2, 95% limits, test alpha 0.05.
+        Dim settings = ReportRun.Cells(122, 1, 123, "1", 124, "2", 142, 95, 70, 0.05)
+        Dim report = ReportRun.Report(Pairs, Sub(panel) Call New BoxPlotReport().BuildReport(316, settings, panel))
+        ReportRun.AssertShows(report, -0.0946945, 0.0000001)
+        ReportRun.AssertShows(report, 0.9256037, 0.0000001)
+        ReportRun.AssertShows(report, -3.014221, 0.000001)
+        ReportRun.AssertShows(report, 17.932728, 0.000001)
+    End Sub
+
+    ''' <summary>
+    ''' Passing-Bablok regression (395) of y on x: the 45 pairwise slopes (none below -1, so no
+    ''' shift), median 1.047619; intercept, the median of y - b x, -0.076190. The 95% ranks are
+    ''' floor((45 - 1.96 sqrt(10*9*25/18)) / 2) = 11 and 35: slopes 0.796610 and 1.257143,
+    ''' intercepts -3.021429 and 2.199153. Worked in python.
+    ''' </summary>
+    <Fact>
+    Public Sub PassingBablokSlopeAndIntercept()
+        ' Y C2, X C1, the coefficient and estimate sections, 95% limits.
+        Dim settings = ReportRun.Cells(3, "2", 13, "1", 40, 1, 42, 1, 43, 95)
+        Dim report = ReportRun.Report(Pairs, Sub(panel) Call New DemingRegressionReport3().LoadReport(395, settings, panel))
+        ReportRun.AssertShows(report, 1.047619, 0.000001)
+        ReportRun.AssertShows(report, -0.07619, 0.000001)
+        ReportRun.AssertShows(report, 0.79661, 0.000001)
+        ReportRun.AssertShows(report, 1.257143, 0.000001)
+        ReportRun.AssertShows(report, -3.021429, 0.000001)
+        ReportRun.AssertShows(report, 2.199153, 0.000001)
+    End Sub
+
+    ''' <summary>
+    ''' The scale-invariant variant (396): the ranks shift by half the negative slopes (2 of 45,
+    ''' shift 1), so the slope is the 24th, 1.065217, its 95% limits the 12th and 36th, 0.8125 and
+    ''' 1.333333, and the intercept -0.307609. Worked in python.
+    ''' </summary>
+    <Fact>
+    Public Sub ShiftedMedianSlopeAndIntercept()
+        Dim settings = ReportRun.Cells(3, "2", 13, "1", 40, 1, 42, 1, 43, 95)
+        Dim report = ReportRun.Report(Pairs, Sub(panel) Call New DemingRegressionReport2().BuildReport(396, settings, panel))
+        ReportRun.AssertShows(report, 1.065217, 0.000001)
+        ReportRun.AssertShows(report, 0.8125, 0.000001)
+        ReportRun.AssertShows(report, 1.333333, 0.000001)
+        ReportRun.AssertShows(report, -0.307609, 0.000001)
+    End Sub
+
+    ''' <summary>
+    ''' Reference interval (399) of twelve values covering 95%: mean 5.05, SD 0.5418822, normal
+    ''' limits 3.987930 and 6.112070; their 90% confidence limits from the noncentral t (12
+    ''' values, noncentrality -/+1.96 sqrt 12) 3.315588 to 4.333967 and 5.766033 to 6.784412.
+    ''' Worked with scipy.
+    ''' </summary>
+    <Fact>
+    Public Sub NormalReferenceLimitsWithConfidenceLimits()
+        Dim rows()() As String = {({"4.1"}), ({"5.3"}), ({"4.8"}), ({"6.0"}), ({"5.1"}), ({"4.6"}), ({"5.7"}), ({"5.0"}), ({"4.4"}), ({"5.5"}), ({"4.9"}), ({"5.2"})}
+        ' Variable C1, two-sided (46 = 0) 95% coverage, 90% confidence, the limits section (20).
+        Dim settings = ReportRun.Cells(1, "1", 46, 0, 36, 0, 37, 95, 39, 90, 31, 0, 20, 1, 26, 20)
+        Dim report = ReportRun.Report(rows, Sub(panel) Call New FENBEFEN.ReferenceIntervals().ComputeReferenceIntervals(399, settings, panel))
+        ReportRun.AssertShows(report, 3.98793, 0.000001)
+        ReportRun.AssertShows(report, 6.11207, 0.000001)
+        ReportRun.AssertShows(report, 3.315588, 0.000001)
+        ReportRun.AssertShows(report, 6.784412, 0.000001)
+    End Sub
+
+End Class
