@@ -1,0 +1,47 @@
+Imports Reporting
+
+''' <summary>
+''' Procedures whose panel layout is absent from this build, run as the panel's Run would, from
+''' their cells and the data sheet, against values worked independently (python with scipy).
+''' </summary>
+Public Class RegressionBuilderTests
+
+    ''' <summary>
+    ''' Two-sample t test for non-inferiority (procedure 414) of column 1 (5.1 6.3 5.8 7.0 6.1 5.5)
+    ''' against column 2 (4.2 5.0 4.9 5.6 4.4), margin 1, 95% confidence: difference 1.146667,
+    ''' pooled standard error 0.372254, t (1.146667 - 1) / 0.372254 = 0.393996 on 9 df, limits
+    ''' 0.304570 and 1.988763; the first mean's limits 5.271605 and 6.661728; Brown-Forsythe F
+    ''' (Levene about medians) 0.216260.
+    ''' </summary>
+    <Fact>
+    Public Sub NonInferiorityTTestComparesTwoColumns()
+        Dim rows()() As String = {({"5.1", "4.2"}), ({"6.3", "5.0"}), ({"5.8", "4.9"}), ({"7.0", "5.6"}), ({"6.1", "4.4"}), ({"5.5", ""})}
+        ' Two-column input (122) of columns 1 and 2 (123, 124), confidence 95% (142), margin 1
+        ' (69) above zero (2), tests at alpha 0.05 (70).
+        Dim settings = ReportRun.Cells(122, 1, 123, "1", 124, "2", 142, 95, 2, 0, 69, 1, 70, 0.05)
+        Dim report = ReportRun.Report(rows, Sub(panel) Call New AnalysisParameters().LoadPanel(414, settings, panel))
+        ReportRun.AssertShows(report, 0.393996, 0.000001)
+        ReportRun.AssertShows(report, 0.30457, 0.000001)
+        ReportRun.AssertShows(report, 1.988763, 0.000001)
+        ReportRun.AssertShows(report, 5.271605, 0.000001)
+        ReportRun.AssertShows(report, 0.21626, 0.000001)
+    End Sub
+
+    ''' <summary>
+    ''' Cross tabulation (procedure 164) of column 1 (A A B B A B B A A) by column 2 (X Y X X X Y
+    ''' Y Y X): counts A 3 2, B 2 2; expected A-X 5 * 5 / 9 = 2.777778; standardized residual of
+    ''' A-Y (2 - 20 / 9) / sqrt(20 / 9) = -0.149071; chi-square 0.09.
+    ''' </summary>
+    <Fact>
+    Public Sub CrossTabulationShowsExpectedCountsAndChiSquare()
+        Dim rows()() As String = {({"A", "X"}), ({"A", "Y"}), ({"B", "X"}), ({"B", "X"}), ({"A", "X"}), ({"B", "Y"}), ({"B", "Y"}), ({"A", "Y"}), ({"A", "X"})}
+        ' Sheet input (110), row variable column 1 (1), column variable column 2 (6), both
+        ' categorical (90, 92), the break tables (61) with their eight statistics (66-73).
+        Dim settings = ReportRun.Cells(110, 0, 1, "1", 6, "2", 90, 0, 92, 0, 61, 1, 66, 1, 67, 1, 68, 1, 69, 1, 70, 1, 71, 1, 72, 1, 73, 1)
+        Dim report = ReportRun.Report(rows, Sub(panel) Call New BreakTableBuilder().BuildTabulation(164, settings, panel))
+        ReportRun.AssertShows(report, 2.777778, 0.000001)
+        ReportRun.AssertShows(report, -0.149071, 0.000001)
+        ReportRun.AssertShows(report, 0.09, 0.000001)
+    End Sub
+
+End Class
