@@ -119,14 +119,14 @@ Partial Friend NotInheritable Class ReportBuilder21
         Select Case _offsetY
             Case 0
                 RecordIndex = SpecParser.ReadFirstValue(0, _sectionItems(1).ParagraphValues(0))
-                _leftComponent.VariableNumber = RecordIndex
+                _leftComponent.VarNo = RecordIndex
                 _leftComponent.Label = CellWriter.ComputeLimit(_componentCount, 0, 0, RecordIndex)
                 ObservationBuilder.AddVariableDescriptor(_originY, RecordIndex, _originX, _historyDepth, (2), _valueItems)
                 ' Keeps the descriptor position of this variable for later lookups.
                 _leftIndex = _originY
             Case 1
                 RecordIndex = SpecParser.ReadFirstValue(0, _sectionItems(127).ParagraphValues(0))
-                _headComponent.VariableNumber = RecordIndex
+                _headComponent.VarNo = RecordIndex
                 _headComponent.Label = CellWriter.ComputeLimit(_componentCount, 0, 0, RecordIndex)
                 _gridOriginRow = _sectionItems(126).ParagraphValues(0)
                 ' A zero here means the groups come from the text in item 129 rather than from the
@@ -139,7 +139,7 @@ Partial Friend NotInheritable Class ReportBuilder21
                     End If
                 Else
                     RecordIndex = SpecParser.ReadFirstValue(0, _sectionItems(128).ParagraphValues(0))
-                    _bottomComponent.VariableNumber = RecordIndex
+                    _bottomComponent.VarNo = RecordIndex
                     _bottomComponent.Label = CellWriter.ComputeLimit(_componentCount, 0, 0, RecordIndex)
                     _cellStyle = CellWriter.CountObservations(RecordIndex, _panelIndex)
                 End If
@@ -151,15 +151,15 @@ Partial Friend NotInheritable Class ReportBuilder21
                 End If
         End Select
         RecordIndex = SpecParser.ReadFirstValue(0, _sectionItems(23).ParagraphValues(0))
-        SummaryRecord.VariableNumber = RecordIndex
+        SummaryRecord.ValueIndex = RecordIndex
         SummaryRecord.Label = CellWriter.ComputeLimit(_componentCount, 0, 0, RecordIndex)
         ObservationBuilder.AddVariableDescriptor(_originY, RecordIndex, _originX, _historyDepth, (2), _valueItems)
         RecordIndex = SpecParser.ReadFirstValue(0, _sectionItems(82).ParagraphValues(0))
-        CurrentRecord.VariableNumber = RecordIndex
+        CurrentRecord.ValueIndex = RecordIndex
         CurrentRecord.Label = CellWriter.ComputeLimit(_componentCount, 0, 0, RecordIndex)
         ObservationBuilder.AddVariableDescriptor(_originY, RecordIndex, _originX, _historyDepth, (2), _valueItems)
         ' Footer settings are read only when spacing is enabled and a current variable is set.
-        If ((_elementSpacing <> 0) AndAlso (CurrentRecord.VariableNumber > 0)) Then
+        If ((_elementSpacing <> 0) AndAlso (CurrentRecord.ValueIndex > 0)) Then
             FooterRowEnd = _sectionItems(322).ParagraphValues(0)
             If Not (FooterRowEnd = 0) Then
                 FooterColumnEnd = _sectionItems(323).ParagraphValues(0)
@@ -168,7 +168,7 @@ Partial Friend NotInheritable Class ReportBuilder21
             End If
         End If
         ' Style settings are read under the same kind of condition as the footer settings above.
-        If ((_stageIndex <> 0) AndAlso (CurrentRecord.VariableNumber > 0)) Then
+        If ((_stageIndex <> 0) AndAlso (CurrentRecord.ValueIndex > 0)) Then
             SecondStyleIndex = _sectionItems(326).ParagraphValues(0)
             If Not (SecondStyleIndex = 0) Then
                 ThirdStyleIndex = _sectionItems(327).ParagraphValues(0)
@@ -188,7 +188,7 @@ Partial Friend NotInheritable Class ReportBuilder21
                 ' _tableRows counts only variables that are set, so _backComponents holds them in
                 ' entries 1.._tableRows with no gaps.
                 _tableRows = _tableRows + (1)
-                _backComponents(_tableRows).VariableNumber = RecordIndex
+                _backComponents(_tableRows).VarNo = RecordIndex
                 _originY = _originY + 1
                 _backComponents(_tableRows).Label = CellWriter.ComputeLimit(_componentCount, 0, 0, RecordIndex)
                 _backComponents(_tableRows).Spec = Trim$(_sectionItems(ColumnIndex + ColumnIndex + (1)).ParagraphValues(0))
@@ -197,7 +197,7 @@ Partial Friend NotInheritable Class ReportBuilder21
             End If
         Next ColumnIndex
         RecordIndex = SpecParser.ReadFirstValue(0, _sectionItems(20).ParagraphValues(0))
-        _tertiaryComponent.VariableNumber = RecordIndex
+        _tertiaryComponent.VarNo = RecordIndex
         _tertiaryComponent.Label = CellWriter.ComputeLimit(_componentCount, 0, 0, RecordIndex)
         ObservationBuilder.AddVariableDescriptor(_originY, RecordIndex, _originX, _historyDepth, (2), _valueItems)
         ' This marks the descriptor at the current _originY as a date. It depends on _originY not
@@ -271,7 +271,7 @@ Partial Friend NotInheritable Class ReportBuilder21
                 ' Records is filled without gaps from index 1, so entries 1..DateXSimIndex are the
                 ' chosen variables and slot 0 is never used.
                 DateXSimIndex = DateXSimIndex + (1)
-                Records(DateXSimIndex).VariableNumber = RecordIndex
+                Records(DateXSimIndex).VarNo = RecordIndex
                 Records(DateXSimIndex).Label = CellWriter.ComputeLimit(_componentCount, 0, 0, RecordIndex)
                 FooterLine = Trim$(_sectionItems((24) + ColumnIndex + ColumnIndex).ParagraphValues(0))
                 If IsNumeric(FooterLine) Then
@@ -291,7 +291,7 @@ Partial Friend NotInheritable Class ReportBuilder21
             If (RecordIndex > 0) Then
                 ObservationBuilder.AddVariableDescriptor(_originY, RecordIndex, _originX, _historyDepth, (2), _valueItems)
                 DateXSimIndex = DateXSimIndex + (1)
-                Records(DateXSimIndex).VariableNumber = RecordIndex
+                Records(DateXSimIndex).VarNo = RecordIndex
                 Records(DateXSimIndex).Label = CellWriter.ComputeLimit(_componentCount, 0, 0, RecordIndex)
                 FooterLine = Trim$(_sectionItems(318).ParagraphValues(0))
                 If IsNumeric(FooterLine) Then
@@ -316,13 +316,13 @@ Partial Friend NotInheritable Class ReportBuilder21
                 _decimalPlaces = _sectionItems(84).ParagraphValues(0)
             Case 1
                 RecordIndex = SpecParser.ReadFirstValue(0, _sectionItems(305).ParagraphValues(0))
-                _rightComponent.VariableNumber = RecordIndex
+                _rightComponent.VarNo = RecordIndex
                 _rightComponent.Label = CellWriter.ComputeLimit(_componentCount, 0, 0, RecordIndex)
                 ObservationBuilder.AddVariableDescriptor(_originY, RecordIndex, _originX, _historyDepth, (2), _valueItems)
                 _rightIndex = _originY
             Case 2
                 RecordIndex = SpecParser.ReadFirstValue(0, _sectionItems(306).ParagraphValues(0))
-                _tailComponent.VariableNumber = RecordIndex
+                _tailComponent.VarNo = RecordIndex
                 _tailComponent.Label = CellWriter.ComputeLimit(_componentCount, 0, 0, RecordIndex)
                 _elementTypeCode = _sectionItems(307).ParagraphValues(0)
                 If (_elementTypeCode = 0) Then
@@ -335,7 +335,7 @@ Partial Friend NotInheritable Class ReportBuilder21
                     ReDim _rowLabels(_paneIndex)
                 Else
                     RecordIndex = SpecParser.ReadFirstValue(0, _sectionItems(309).ParagraphValues(0))
-                    _primaryComponent.VariableNumber = RecordIndex
+                    _primaryComponent.VarNo = RecordIndex
                     _primaryComponent.Label = CellWriter.ComputeLimit(_componentCount, 0, 0, RecordIndex)
                     _spanIndex = CellWriter.CountObservations(RecordIndex, _panelIndex)
                     ' One label slot is kept for each counted observation of the variable.
@@ -364,7 +364,7 @@ Partial Friend NotInheritable Class ReportBuilder21
                 If (InStr(FooterLine, StringTable.GetString(29085)) = 0) Then
                     ObservationBuilder.AddVariableDescriptor(_originY, RecordIndex, _originX, _historyDepth, (2), _valueItems)
                     ColumnBase = ColumnBase + (1)
-                    _adjustmentRules(ColumnBase).VariableNumber = RecordIndex
+                    _adjustmentRules(ColumnBase).VarNo = RecordIndex
                     _adjustmentRules(ColumnBase).Label = CellWriter.ComputeLimit(_componentCount, 0, 0, RecordIndex)
                     If IsNumeric(FooterLine) Then
                         _adjustmentRules(ColumnBase).Value = CDbl(FooterLine)
@@ -377,7 +377,7 @@ Partial Friend NotInheritable Class ReportBuilder21
                     ValueFormatter.TrimText(FooterLine, StringTable.GetString(29085))
                     ObservationBuilder.AddVariableDescriptor(_originY, RecordIndex, _originX, _historyDepth, (2), _valueItems)
                     ColumnBase = ColumnBase + (1)
-                    _adjustmentRules(ColumnBase).VariableNumber = RecordIndex
+                    _adjustmentRules(ColumnBase).VarNo = RecordIndex
                     _adjustmentRules(ColumnBase).Label = CellWriter.ComputeLimit(_componentCount, 0, 0, RecordIndex)
                     _adjustmentRules(ColumnBase).IsList = (1)
                     If IsNumeric(FooterLine) Then
@@ -401,7 +401,7 @@ Partial Friend NotInheritable Class ReportBuilder21
             For ColumnIndex = (1) To ColumnOffset
                 RecordIndex = _indexBuffer(ColumnIndex)
                 ObservationBuilder.AddVariableDescriptor(_originY, RecordIndex, _originX, _historyDepth, (2), _valueItems)
-                _frontComponents(ColumnIndex).VariableNumber = RecordIndex
+                _frontComponents(ColumnIndex).ValueIndex = RecordIndex
                 _frontComponents(ColumnIndex).Label = CellWriter.ComputeLimit(_componentCount, 0, 0, RecordIndex)
             Next ColumnIndex
         End If

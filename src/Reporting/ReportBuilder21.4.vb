@@ -29,8 +29,8 @@ Partial Friend NotInheritable Class ReportBuilder21
 				For ColumnIndex = 1 To DateXSimIndex
 					' Dividing by the standard deviation puts all attributes on one scale. A
 					' non-positive deviation falls back to the raw difference.
-					If Records(ColumnIndex).StdDev > 0 Then
-						divisor = Records(ColumnIndex).StdDev
+					If Records(ColumnIndex).TotalValues > 0 Then
+						divisor = Records(ColumnIndex).TotalValues
 					Else
 						divisor = 1
 					End If
@@ -133,12 +133,12 @@ Partial Friend NotInheritable Class ReportBuilder21
 				For RowIndex = 1 To _groupIndex
 					With Items(ItemIndexes(RowIndex))
 						_dampingRatio = DataTypes(LabelIndex).X(RecordIndex) - .X(RecordIndex)
-						If _adjustmentRules(RecordIndex).AdjType = 0 Then
-							.Adj(RecordIndex) = _adjustmentRules(RecordIndex).AdjValue * _dampingRatio
+						If _adjustmentRules(RecordIndex).IsList = 0 Then
+							.Adj(RecordIndex) = _adjustmentRules(RecordIndex).Value * _dampingRatio
 						Else
-							_minZ = _adjustmentRules(RecordIndex).AdjValue / 100 * _dampingRatio
+							_minZ = _adjustmentRules(RecordIndex).Value / 100 * _dampingRatio
 							' Percentage rules apply to the running adjusted price, so they
-							' compound in column order. For example, AdjValue 5 with a difference
+							' compound in column order. For example, Value 5 with a difference
 							' of 2 gives 10% of the price from the step before.
 							.Adj(RecordIndex) = _minZ * .SalePriceAdj(RecordIndex - 1)
 						End If

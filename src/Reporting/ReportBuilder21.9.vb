@@ -135,12 +135,12 @@ Partial Friend NotInheritable Class ReportBuilder21
 				ReDim RowValues(11)
 				RowValues(1) = _adjustmentRules(RecordIndex).Caption
 				With _adjustmentRules(RecordIndex)
-					' ValueKind 0 puts the 423381 text before Amount, and any other kind appends
+					' IsList 0 puts the 423381 text before Value, and any other kind appends
 					' the 29085 suffix.
-					If (.ValueKind = 0) Then
-						RowValues(2) = (EmptyText & StringTable.GetString(423381) & CStr(.Amount))
+					If (.IsList = 0) Then
+						RowValues(2) = (EmptyText & StringTable.GetString(423381) & CStr(.Value))
 					Else
-						RowValues(2) = (EmptyText & CStr(.Amount) & StringTable.GetString(29085))
+						RowValues(2) = (EmptyText & CStr(.Value) & StringTable.GetString(29085))
 					End If
 					' FormatIndex 0 prints the raw value through CStr. Any other value is a
 					' 1-based index into ReportSettings.FormatStrings.

@@ -44,4 +44,26 @@ Public Class RegressionBuilderTests
         ReportRun.AssertShows(report, 0.09, 0.000001)
     End Sub
 
+    ''' <summary>
+    ''' Comparable sales (procedure 371): the subject (row 1, size 1500) against four sales (price
+    ''' 100000 120000 95000 130000, size 1450 1600 1300 1750), size weighted 1 and adjusted 50 a
+    ''' unit. Distances |size - 1500| / 193.649167 (the sales' standard deviation): 0.2582 0.5164
+    ''' 1.0328; adjusted prices 102500 115000 105000; the value, the mean of the three nearest, 107500.
+    ''' </summary>
+    <Fact>
+    Public Sub ComparableSalesAdjustTheNearestSales()
+        Dim rows()() As String = {({"", "1500"}), ({"100000", "1450"}), ({"120000", "1600"}), ({"95000", "1300"}), ({"130000", "1750"})}
+        ' Subject by row range (130, 131), price column 1 (23), column 2 both the similarity
+        ' variable of weight 1 (25, 26) and the adjustment of 50 a unit (201, 202); three sales
+        ' kept (83, 84, 86), valued by their mean (97), distances to 4 decimals (91), the summary
+        ' and the adjustment grid (89, 88).
+        Dim settings = ReportRun.Cells(130, 2, 131, "1 TO 1", 23, "1", 25, "2", 26, "1", 201, "2", 202, "50", 83, 3, 84, 3, 86, 3, 97, 2, 91, 4, 89, 1, 88, 1)
+        Dim report = ReportRun.Report(rows, Sub(panel) Call New ReportBuilder21().PopulateReport(371, settings, panel))
+        ReportRun.AssertShows(report, 0.2582, 0.00005)
+        ReportRun.AssertShows(report, 1.0328, 0.00005)
+        ReportRun.AssertShows(report, 102500, 0.5)
+        ReportRun.AssertShows(report, 115000, 0.5)
+        ReportRun.AssertShows(report, 107500, 0.5)
+    End Sub
+
 End Class
