@@ -174,11 +174,14 @@ Partial Module EigenSolver
     Public Sub InitializeData(ByRef d As LayoutModel.LayoutCell)
         ' ReDim without Preserve discards any existing contents. The upper bounds are inclusive,
         ' so Cells is 11 by 4, Headers has 4 entries, Rulers 6 and Widths 11. WriteEntry reads
-        ' Rulers(1) and Rulers(2), so these arrays must be sized before it runs.
+        ' Rulers(1) and Rulers(2), so these arrays must be sized before it runs; PopulateWorksheet
+        ' fills RowCnt and CoefNames for up to 10 factors.
         ReDim d.Cells(10, 3)
         ReDim d.Headers(3)
         ReDim d.Rulers(5)
         ReDim d.Widths(10)
+        ReDim d.RowCnt(10)
+        ReDim d.CoefNames(10, 3)
     End Sub
 End Module
 End Namespace

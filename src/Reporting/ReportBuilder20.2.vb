@@ -251,7 +251,7 @@ L2900:
         ' PopulateWorksheet.
         Call EigenSolver.PopulateWorksheet(87, 86, 85, _defaultAlign, 27, 1, 0, 19, 20, 21,
             81, 82, 83, 84, 22, 24, 25, 26, 23, 88, _chartStyles, _correlationMatrices)
-        _statsResult.PageFlag = _correlationMatrices.Options(19)
+        _statsResult.PageFlag = _correlationMatrices.ParamPos(19)
         _scatterPlotMode.ConnectPoints = _chartStyles(52).Values(0)
 
         _startColumn = CellWriter.GetCount()

@@ -43,6 +43,7 @@ Partial Friend NotInheritable Class ReportBuilder9
         ProgressReporter.DoEvents2()
         Number37 = 1
         ReDim Indices22(Number36)
+        ReDim Samples05(Number36)
 
         _totalCells = Number36
 

@@ -18,7 +18,8 @@ Partial Friend NotInheritable Class ReportBuilder9
     ''' Reads the rows the filter allows: the part of each row into _cells, its measurements into
     ''' _values(operator, row) (-1.7E+308 where a row has none), the levels of the part (and
     ''' operator) factor into Grid04, _labels and _dimensions, and sizes the cell arrays the fit
-    ''' indexes: cell = part + (parts + 1) * operator (Indices07), counted from 1 (Indices13).
+    ''' indexes: cell = part + (parts + 1) * operator (Indices07), counted from 1 (Indices13), and
+    ''' the cell's levels (Indices11).
     ''' </summary>
     Private Sub ReadStudyData(ByVal byOperator As Boolean)
         Dim factorCount As Integer = If(byOperator, 2, 1)
@@ -81,6 +82,7 @@ Partial Friend NotInheritable Class ReportBuilder9
 
         Indices07(2) = _dimensions(1) + 1
         ReDim Indices13(CurrentItem.FactorCount)
+        ReDim Indices11(CurrentItem.FactorCount)
         Indices13(2) = _dimensions(1)
         Indices13(1) = -_dimensions(1)
         Number36 = (_dimensions(1) + 1) * (_dimensions(2) + 1)

@@ -1,0 +1,129 @@
+Imports Reporting
+
+''' <summary>
+''' Procedures whose panel layout is not in this build, run as their panel's Run item runs them:
+''' the builder called on the cells it reads, with the data typed into the sheet, and the report
+''' read back against values worked independently (python3 with scipy).
+''' </summary>
+Public Class BuilderJobTests
+
+    ''' <summary>
+    ''' Data screening (23) of C1 and C2, one value of C2 missing: C2 has 9 values, mean 12.888889,
+    ''' sd 3.257470; D'Agostino's skewness z 1.807261 (p 0.070722), kurtosis z 1.516746, omnibus
+    ''' K2 5.566711 (p 0.061831), as scipy's skewtest, kurtosistest and normaltest give.
+    ''' </summary>
+    <Fact>
+    Public Sub DataScreeningCountsAndNormality()
+        Dim rows()() As String = {({"3", "10"}), ({"5", "12"}), ({"4", ""}), ({"8", "15"}), ({"6", "11"}), ({"7", "13"}), ({"2", "9"}), ({"9", "20"}), ({"5", "14"}), ({"6", "12"})}
+        ' Variables C1 C2, 20 distinct values tracked, no Box-Cox, alpha 0.05, the summary and
+        ' normality sections on.
+        Dim settings = ReportRun.Cells(1, "1 2", 2, 20, 3, 0, 9, 0.05, 10, 1, 12, 1, 13, 1, 20, "", 21, "")
+        Dim report = ReportRun.Report(rows, Sub(panel) Call New SampleStatistics().LoadReport(23, settings, panel))
+        ReportRun.AssertShows(report, 12.888889, 0.000001)
+        ReportRun.AssertShows(report, 3.25747, 0.000001)
+        ReportRun.AssertShows(report, 1.807261, 0.000001)
+        ReportRun.AssertShows(report, 0.070722, 0.000001)
+        ReportRun.AssertShows(report, 1.516746, 0.000001)
+        ReportRun.AssertShows(report, 5.566711, 0.000001)
+        ReportRun.AssertShows(report, 0.061831, 0.000001)
+    End Sub
+
+    ''' <summary>
+    ''' One-way analysis of variance (5) of C1 by the groups in C2 (5 7 6 / 8 9 10 / 4 3 5 6): error
+    ''' mean square 1.285714, F 13.65 on 2 and 7 df (p 0.003840), Levene's test 0.4 (p 0.684718),
+    ''' Bartlett's 0.189187 (p 0.909743), Kruskal-Wallis H 6.828221 (p 0.032906), as scipy's
+    ''' f_oneway, levene, bartlett and kruskal give.
+    ''' </summary>
+    <Fact>
+    Public Sub OneWayAnovaOfThreeGroups()
+        Dim rows()() As String = {({"5", "1"}), ({"7", "1"}), ({"6", "1"}), ({"8", "2"}), ({"9", "2"}), ({"10", "2"}), ({"4", "3"}), ({"3", "3"}), ({"5", "3"}), ({"6", "3"})}
+        ' Response C1, factor C2, alpha 0.05, the test, table, variance and Kruskal-Wallis
+        ' sections on, plots off, six decimals.
+        Dim settings = ReportRun.Cells(1, "1", 2, "2", 8, 0.05, 12, 1, 13, 1, 14, 1, 127, 1, 15, 1, 16, 1, 122, 6, 123, 6, 124, 6, 125, 6, 126, 6, 128, 6, 129, 6)
+        Dim report = ReportRun.Report(rows, Sub(panel) Call New ReportBuilder20().RunAnalysis(5, settings, panel))
+        ReportRun.AssertShows(report, 1.285714, 0.000001)
+        ReportRun.AssertShows(report, 13.65, 0.000001)
+        ReportRun.AssertShows(report, 0.00384, 0.000001)
+        ReportRun.AssertShows(report, 0.684718, 0.000001)
+        ReportRun.AssertShows(report, 0.909743, 0.000001)
+        ReportRun.AssertShows(report, 6.828221, 0.000001)
+        ReportRun.AssertShows(report, 0.032906, 0.000001)
+    End Sub
+
+    ''' <summary>
+    ''' Two-level design analysis (27) of C1 on the factors C2 and C3 coded -1/1, responses 31 47 39
+    ''' 75: mean 48, effects A 26, B 18, AB 10 (half the difference of the means at +1 and -1 is
+    ''' the coefficient), sums of squares 4 (effect / 2)^2: 676, 324, 100, total 1100 (by hand).
+    ''' No decimals: the decimal point of the number formats is hidden text, so whole numbers are
+    ''' read back.
+    ''' </summary>
+    <Fact>
+    Public Sub TwoLevelDesignEffects()
+        Dim rows()() As String = {({"31", "-1", "-1"}), ({"47", "1", "-1"}), ({"39", "-1", "1"}), ({"75", "1", "1"})}
+        ' Response C1, factors C2 C3, no blocks, interactions up to two factors, alpha 0.05.
+        Dim settings = ReportRun.Cells(1, "1", 3, "2 3", 2, "", 7, 3, 8, 0.05, 12, 0, 13, 0)
+        Dim report = ReportRun.Report(rows, Sub(panel) Call New ExperimentReport().BuildReport(27, settings, panel))
+        For Each value As Double In {48, 26, 18, 10, 676, 324, 100, 1100}
+            ReportRun.AssertShows(report, value, 0)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Gage R and R study (85) of C1, parts in C2 (3), operators in C3 (2), two trials each:
+    ''' sums of squares parts 20.58, operators 0.48, interaction 0.02, repeatability 0.3; variance
+    ''' components parts (10.29 - 0.01) / 4 = 2.57, operators (0.48 - 0.01) / 6 = 0.078333, gage
+    ''' R and R 0.108333 of a total 2.678333 (4.044804 percent, 20.111698 percent of the study
+    ''' spread), worked with numpy.
+    ''' </summary>
+    <Fact>
+    Public Sub GageStudyVarianceComponents()
+        Dim rows()() As String = {({"10.1", "1", "1"}), ({"10.3", "1", "1"}), ({"10.6", "1", "2"}), ({"10.4", "1", "2"}), ({"12.0", "2", "1"}), ({"12.4", "2", "1"}), ({"12.5", "2", "2"}), ({"12.9", "2", "2"}), ({"8.9", "3", "1"}), ({"9.3", "3", "1"}), ({"9.6", "3", "2"}), ({"9.4", "3", "2"})}
+        ' Response C1, parts C2, operators C3, 95 percent limits, the tables on and plots off.
+        Dim settings = ReportRun.Cells(1, "1", 2, "2", 6, "3", 7, 95, 15, 1, 16, 1, 17, 1, 18, 1, 19, 1, 20, 1, 21, 1)
+        Dim report = ReportRun.Report(rows, Sub(panel) Call New ReportBuilder9().BuildPageReport(85, settings, panel))
+        ReportRun.AssertShows(report, 20.58, 0.000001)
+        ReportRun.AssertShows(report, 2.57, 0.000001)
+        ReportRun.AssertShows(report, 0.078333, 0.000001)
+        ReportRun.AssertShows(report, 0.108333, 0.000001)
+        ReportRun.AssertShows(report, 2.678333, 0.000001)
+        ReportRun.AssertShows(report, 4.044804, 0.000001)
+        ReportRun.AssertShows(report, 20.111698, 0.000001)
+    End Sub
+
+    ''' <summary>
+    ''' Ratio of polynomials fit (17) of C1 on C2, y = (A + B x) / (1 + C x), untransformed:
+    ''' least squares by scipy's curve_fit (tolerances 1e-15) gives A 1.038974, B 1.951374, C
+    ''' 0.487538, residual sum of squares 0.00346269. The fit stops when a step no longer shows in
+    ''' single precision, so the estimates are checked to 0.0002.
+    ''' </summary>
+    <Fact>
+    Public Sub RatioOfPolynomialsFit()
+        Dim rows()() As String = {({"2.02", "1"}), ({"2.47", "2"}), ({"2.81", "3"}), ({"3.02", "4"}), ({"3.123", "5"}), ({"3.28", "6"}), ({"3.323", "7"}), ({"3.38", "8"})}
+        ' Y C1 and X C2 untransformed (transform 6), x to the first power above and below, the
+        ' damping settings, 500 iterations at most, alpha 0.05, plots off.
+        Dim settings = ReportRun.Cells(1, "1", 3, "2", 2, 5, 4, 5, 8, 1, 13, 1, 46, 0.01, 47, 10, 48, 0.1, 49, 0.000001, 50, 500, 54, 0.05)
+        Dim report = ReportRun.Report(rows, Sub(panel) Call New CurveFitter2().BuildFitPlots(17, settings, panel))
+        ReportRun.AssertShows(report, 1.038974, 0.0002)
+        ReportRun.AssertShows(report, 1.951374, 0.0002)
+        ReportRun.AssertShows(report, 0.487538, 0.0002)
+        ReportRun.AssertShows(report, 0.00346269, 0.00000001)
+    End Sub
+
+    ''' <summary>
+    ''' Sum of functions fit (20) of C1 on x and ln x of C2: y = b0 + b1 x + b2 ln x by least
+    ''' squares (numpy) b0 1.008349, b1 1.997626, b2 3.001684, standard errors 0.021019,
+    ''' 0.014302, 0.049807.
+    ''' </summary>
+    <Fact>
+    Public Sub SumOfFunctionsFit()
+        Dim rows()() As String = {({"3.02", "1"}), ({"7.049", "2"}), ({"10.306", "3"}), ({"13.179", "4"}), ({"15.808", "5"}), ({"18.405", "6"}), ({"20.828", "7"}), ({"23.218", "8"})}
+        ' Y C1 untransformed, X C2; term 1 x (function 6), term 2 ln x (function 4), each of
+        ' 1 * x + 0; the damping settings, 500 iterations at most, alpha 0.05, plots off.
+        Dim settings = ReportRun.Cells(1, "1", 3, "2", 2, 5, 7, 6, 8, 0, 9, 1, 10, 4, 11, 0, 12, 1, 46, 0.01, 47, 0.1, 48, 10, 49, 0.000001, 50, 500, 54, 0.05)
+        Dim report = ReportRun.Report(rows, Sub(panel) Call New ModelFitter2().BuildFitPlots(20, settings, panel))
+        For Each value As Double In {1.008349, 1.997626, 3.001684, 0.021019, 0.014302, 0.049807}
+            ReportRun.AssertShows(report, value, 0.000001)
+        Next
+    End Sub
+
+End Class
