@@ -111,13 +111,16 @@ Public Class ControlChartJobTests
     End Sub
 
     <Fact>
-    Public Sub Capability330CountsValuesOutOfSpecification()
-        ' Limits 9 and 11, target 10: 3 of the 18 values above 11 (16.6667 %, 166666.67 per
-        ' million), none below 9.
-        Dim report = ReportRun.Report(Subgroups, Sub(p) Call New CapabilityAnalyzer().BuildXbarChart(330, SubgroupCells(33, "9", 34, "11", 35, "10"), p))
-        ReportRun.AssertShows(report, 10.327778, 0.00001)
+    Public Sub Capability330FromPooledSigma()
+        ' Limits 9 and 11, target 10, sigma the pooled s (cell 15 = 1): Cp 2 / (6 s) 1.162476,
+        ' Cpk (11 - mean) / (3 s) 0.781442, Cpm 2 / (6 sqrt(s^2 + (mean - 10)^2)) 0.765403; 3 of
+        ' the 18 values above 11 (16.6667 %), 0.953072 % expected above from the normal.
+        Dim report = ReportRun.Report(Subgroups, Sub(p) Call New CapabilityAnalyzer().BuildXbarChart(330, SubgroupCells(33, "9", 34, "11", 35, "10", 15, 1), p))
+        ReportRun.AssertShows(report, 1.162476, 0.000001)
+        ReportRun.AssertShows(report, 0.781442, 0.000001)
+        ReportRun.AssertShows(report, 0.765403, 0.000001)
         ReportRun.AssertShows(report, 16.666667, 0.00001)
-        ReportRun.AssertShows(report, 166666.667, 0.001)
+        ReportRun.AssertShows(report, 0.953072, 0.000001)
     End Sub
 
     ' The attribute charts: 35 nonconforming of 400, p-bar 0.0875; the eighth sample (16, p 0.32)
