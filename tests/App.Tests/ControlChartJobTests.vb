@@ -112,12 +112,18 @@ Public Class ControlChartJobTests
 
     <Fact>
     Public Sub Capability330FromPooledSigma()
-        ' Limits 9 and 11, target 10, sigma the pooled s (cell 15 = 1): Cp 2 / (6 s) 1.162476,
-        ' Cpk (11 - mean) / (3 s) 0.781442, Cpm 2 / (6 sqrt(s^2 + (mean - 10)^2)) 0.765403; 3 of
+        ' Limits 9 and 11, target 10, sigma the pooled s (cell 15 = 1), alpha 0.05 (cell 19):
+        ' Cp 2 / (6 s) 1.162476, its interval Cp sqrt(chi2(0.025 / 0.975, 17) / 17) 0.775427 to
+        ' 1.549168; Cpk (11 - mean) / (3 s) 0.781442 -+ 1.959964 sqrt(17 / (9 18 15) + Cpk^2 / 30
+        ' (1 + 6 / 17)) 0.417210 to 1.145675; Cpm 2 / (6 sqrt(s^2 + (mean - 10)^2)) 0.765403; 3 of
         ' the 18 values above 11 (16.6667 %), 0.953072 % expected above from the normal.
-        Dim report = ReportRun.Report(Subgroups, Sub(p) Call New CapabilityAnalyzer().BuildXbarChart(330, SubgroupCells(33, "9", 34, "11", 35, "10", 15, 1), p))
+        Dim report = ReportRun.Report(Subgroups, Sub(p) Call New CapabilityAnalyzer().BuildXbarChart(330, SubgroupCells(33, "9", 34, "11", 35, "10", 15, 1, 19, 0.05), p))
         ReportRun.AssertShows(report, 1.162476, 0.000001)
+        ReportRun.AssertShows(report, 0.775427, 0.000001)
+        ReportRun.AssertShows(report, 1.549168, 0.000001)
         ReportRun.AssertShows(report, 0.781442, 0.000001)
+        ReportRun.AssertShows(report, 0.41721, 0.000001)
+        ReportRun.AssertShows(report, 1.145675, 0.000001)
         ReportRun.AssertShows(report, 0.765403, 0.000001)
         ReportRun.AssertShows(report, 16.666667, 0.00001)
         ReportRun.AssertShows(report, 0.953072, 0.000001)
