@@ -81,6 +81,8 @@ Friend NotInheritable Class LayoutBuilder4
 		Stats.Count12 = Math.Abs(MathHelper.ReadDouble(SheetCells(3).ParagraphValues(0)))
 		Stats.Count21 = Math.Abs(MathHelper.ReadDouble(SheetCells(2).ParagraphValues(0)))
 		Stats.Count22 = Math.Abs(MathHelper.ReadDouble(SheetCells(4).ParagraphValues(0)))
+		' ComputeLinearFit reads the counts as Freq11 to Freq22.
+		Stats.Freq11 = Stats.Count11 : Stats.Freq12 = Stats.Count12 : Stats.Freq21 = Stats.Count21 : Stats.Freq22 = Stats.Count22
 
 		If (Stats.Count11 < 0) Or (Stats.Count12 < 0) Or (Stats.Count21 < 0) Or (Stats.Count22 < 0) Then
 			ErrorMessage = StringTable.GetString(1005604)

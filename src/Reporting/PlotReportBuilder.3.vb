@@ -63,12 +63,12 @@ Namespace Reporting
                             ' Joins the four counts in two pairs. Each pair uses one separator,
                             ' and the two pairs are joined by another.
                             _outputFields(2) = CStr(.Calibration.Count1) & StringTable.GetString(233980) & CStr(.Calibration.Count2) & StringTable.GetString(119935) & CStr(.Calibration.Count3) & StringTable.GetString(233980) & CStr(.Calibration.Count4)
-                            _outputFields(3) = ValueFormatter.FormatValue(.Calibration.Estimate, _dataSet.Format)
-                            _outputFields(4) = ValueFormatter.FormatValue(.Calibration.StandardError, _dataSet.Format)
+                            _outputFields(3) = ValueFormatter.FormatValue(.Calibration.Proportion1, _dataSet.Format)
+                            _outputFields(4) = ValueFormatter.FormatValue(.Calibration.Proportion2, _dataSet.Format)
                             _outputFields(5) = ValueFormatter.FormatValue(.UpperLimits(1).Value, _dataSet.Labels(1))
                             _outputFields(6) = ValueFormatter.FormatValue(.UpperLimits(2).Value, _dataSet.Labels(2))
                             _outputFields(7) = ValueFormatter.FormatValue(.UpperLimits(3).Value, _dataSet.Labels(3))
-                            ' A Quality of 1 blanks the counts and both estimates and relabels the
+                            ' A Quality of 1 blanks the counts and both proportions and relabels the
                             ' sequence cell. The three limits are still printed.
                             If .Quality = 1 Then
                                 _outputFields(2) = ""

@@ -114,15 +114,15 @@ Partial Friend NotInheritable Class PlotReportBuilder
                             Call ReportPrinter.ApplyFormatting(_pageHeader, 0, 0)
                         End If
                         _outputFields(1) = .Sequence
-                        _outputFields(2) = ValueFormatter.FormatValue(.Calibration.Estimate, _dataSet.Format)
-                        _outputFields(3) = ValueFormatter.FormatValue(.Calibration.StdError, _dataSet.Format)
+                        _outputFields(2) = ValueFormatter.FormatValue(.Calibration.Proportion1, _dataSet.Format)
+                        _outputFields(3) = ValueFormatter.FormatValue(.Calibration.Proportion2, _dataSet.Format)
                         _outputFields(5) = ValueFormatter.FormatValue(.UpperLimits(_columnIndex).Lower, _dataSet.Labels(_columnIndex))
                         ' Columns run value, lower, upper (fields 4, 5, 6), even though the lower
                         ' limit is formatted first.
                         _outputFields(4) = ValueFormatter.FormatValue(.UpperLimits(_columnIndex).Value, _dataSet.Labels(_columnIndex))
                         _outputFields(6) = ValueFormatter.FormatValue(.UpperLimits(_columnIndex).Upper, _dataSet.Labels(_columnIndex))
                         _outputFields(7) = ValueFormatter.FormatValue(.Values(_columnIndex), _dataSet.Path)
-                        ' For a Quality 1 row the estimate, standard error and last column are
+                        ' For a Quality 1 row the two proportions and last column are
                         ' blanked and the sequence is replaced by a fixed label, but the limits
                         ' are still printed.
                         If .Quality = 1 Then

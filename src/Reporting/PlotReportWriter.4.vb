@@ -75,14 +75,14 @@ Partial Friend NotInheritable Class PlotReportWriter
 
                         _rowValues(1) = .Sequence
                         _rowValues(2) = .Calibration.FirstLow & StringTable.GetString(233980) & .Calibration.FirstHigh & StringTable.GetString(119935) & .Calibration.SecondLow & StringTable.GetString(233980) & .Calibration.SecondHigh
-                        _rowValues(3) = ValueFormatter.FormatValue(.Calibration.Estimate, SessionConfig.Format)
-                        _rowValues(4) = ValueFormatter.FormatValue(.Calibration.StandardError, SessionConfig.Format)
+                        _rowValues(3) = ValueFormatter.FormatValue(.Calibration.Proportion1, SessionConfig.Format)
+                        _rowValues(4) = ValueFormatter.FormatValue(.Calibration.Proportion2, SessionConfig.Format)
                         _rowValues(5) = ValueFormatter.FormatValue(.UpperLimits(1).Value, SessionConfig.Labels(1))
                         _rowValues(6) = ValueFormatter.FormatValue(.UpperLimits(2).Value, SessionConfig.Labels(2))
                         _rowValues(7) = ValueFormatter.FormatValue(.UpperLimits(3).Value, SessionConfig.Labels(3))
 
-                        ' Items with Quality 1 keep their three limits but lose range, estimate
-                        ' and standard error, and show a fixed label instead of their sequence.
+                        ' Items with Quality 1 keep their three limits but lose range and the
+                        ' two proportions, and show a fixed label instead of their sequence.
                         If .Quality = 1 Then
                             _rowValues(2) = ""
                             _rowValues(3) = ""

@@ -101,8 +101,8 @@ Partial Friend NotInheritable Class PlotReportWriter
                             ReportPrinter.ApplyFormatting(_headerFormat, 0, 0)
                         End If
                         _rowValues(1) = .Sequence
-                        _rowValues(2) = ValueFormatter.FormatValue(.Calibration.FirstStat, SessionConfig.Format)
-                        _rowValues(3) = ValueFormatter.FormatValue(.Calibration.SecondStat, SessionConfig.Format)
+                        _rowValues(2) = ValueFormatter.FormatValue(.Calibration.Proportion1, SessionConfig.Format)
+                        _rowValues(3) = ValueFormatter.FormatValue(.Calibration.Proportion2, SessionConfig.Format)
                         ' Column 4 is the estimate, column 5 the lower limit and column 6 the
                         ' upper limit.
                         _rowValues(5) = ValueFormatter.FormatValue(.UpperLimits(_columnNumber).Lower, SessionConfig.Labels(_columnNumber))

@@ -1,0 +1,103 @@
+Imports Reporting
+
+''' <summary>
+''' Procedures whose panel layouts are absent from this build, run from their builders as their
+''' panels' Run does, against values worked independently.
+''' </summary>
+Public Class MoreBuilderJobTests
+
+    ''' <summary>
+    ''' One diagnostic test against the truth (172), cells 40, 10 / 8, 42: row totals 50 and 50,
+    ''' column totals 48 and 52, a share 40 / 100 of all in the first cell, and the odds ratio with
+    ''' a half added to every cell, 40.5 * 42.5 / (10.5 * 8.5) = 19.2857, its 95% limits exp(ln OR
+    ''' -/+ 1.95996 sqrt(sum 1 / cell)) 7.0841 and 52.5034.
+    ''' </summary>
+    <Fact>
+    Public Sub DiagnosticTestTableAndOddsRatio()
+        Dim settings = ReportRun.Cells(1, "40", 3, "10", 2, "8", 4, "42", 5, 95, 7, 4, 34, 1, 35, 1, 39, 1)
+        Dim report = ReportRun.Report({({"x"})}, Sub(panel) Call New LayoutBuilder4().Render(172, settings, panel))
+        ReportRun.AssertShows(report, 48, 0)
+        ReportRun.AssertShows(report, 52, 0)
+        ReportRun.AssertShows(report, 0.4, 0.00005)
+        ReportRun.AssertShows(report, 19.2857, 0.00005)
+        ReportRun.AssertShows(report, 7.0841, 0.00005)
+        ReportRun.AssertShows(report, 52.5034, 0.00005)
+    End Sub
+
+    ''' <summary>
+    ''' Two diagnostic tests on the same subjects (174), pairs 30 both positive, 10 and 5
+    ''' discordant, 55 both negative: positive shares 0.40 and 0.35, their difference 0.05 with
+    ''' Wald limits 0.05 -/+ 1.95996 sqrt(15 - 5^2 / 100) / 100 = -0.0253 and 0.1253, the ratio
+    ''' 1.1429 with limits exp(ln 1.1429 -/+ 1.95996 sqrt(15 / (40 * 35))) = 0.9330 and 1.3999,
+    ''' and McNemar's z 5 / sqrt(15) = 1.2910 with two-sided p 0.1967.
+    ''' </summary>
+    <Fact>
+    Public Sub PairedDiagnosticTestsCompareShares()
+        Dim settings = ReportRun.Cells(1, "30", 3, "10", 2, "5", 4, "55", 8, 0.05, 9, 0.05, 10, 4, 11, 4, 12, 0.1, 13, 1.25)
+        Dim report = ReportRun.Report({({"x"})}, Sub(panel) Call New ReportPageBuilder().BuildReport(174, settings, panel))
+        For Each expected In {0.35, -0.0253, 0.1253, 1.1429, 0.933, 1.3999, 1.291, 0.1967}
+            ReportRun.AssertShows(report, expected, 0.00005)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Meta-analysis of three two-arm studies (178; events and non-events per arm), fixed-effect
+    ''' inverse-variance pooling: log odds ratio pooled to 0.506073
+    ''' (limits 0.307943, 0.831679, weights 33.2881%), risk ratio 0.593470, risk difference
+    ''' -0.104477, heterogeneity Q of the odds ratios 0.038095 on 2 df (p 0.981133); the study
+    ''' table shows the arms' proportions 0.24 and 0.4.
+    ''' </summary>
+    <Fact>
+    Public Sub MetaAnalysisOfProportionsPoolsStudies()
+        Dim rows()() As String = {({"12", "38", "20", "30"}), ({"5", "45", "9", "41"}), ({"15", "85", "25", "75"})}
+        Dim settings = ReportRun.Cells(1, "1", 2, "2", 3, "3", 4, "4", 12, 0.05, 18, 1, 19, 1, 20, 1, 16, 1, 13, 1, 17, 1, 22, 1)
+        Dim report = ReportRun.Report(rows, Sub(panel) Call New PlotReportWriter().BuildReport(178, settings, panel))
+        For Each expected In {0.506073, 0.307943, 0.831679, 33.288143, 0.59347, -0.104477, 0.038095, 0.981133, 0.24}
+            ReportRun.AssertShows(report, expected, 0.000001)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Meta-analysis of three matched-pair studies (179; cells a, b, c, d): per study the odds
+    ''' ratio b / c, the ratio (a + b) / (a + c) and difference (b - c) / n; pooled by inverse
+    ''' variance, odds ratio 2.385284 (limits 1.138057, 4.999384), ratio 1.269477, difference
+    ''' 0.091155, the test of the pooled odds ratio chi-square 5.301451 (p 0.021308); the study
+    ''' table shows study 1's proportions 0.4 and 0.3.
+    ''' </summary>
+    <Fact>
+    Public Sub MetaAnalysisOfPairedProportionsPoolsStudies()
+        Dim rows()() As String = {({"12", "8", "3", "27"}), ({"20", "10", "5", "15"}), ({"9", "6", "2", "33"})}
+        Dim settings = ReportRun.Cells(1, "1", 2, "2", 3, "3", 4, "4", 12, 0.05, 18, 1, 19, 1, 20, 1, 16, 1, 13, 1, 17, 1, 22, 1)
+        Dim report = ReportRun.Report(rows, Sub(panel) Call New PlotReportBuilder().PopulateForm(179, settings, panel))
+        For Each expected In {2.385284, 1.138057, 4.999384, 1.269477, 0.091155, 5.301451, 0.021308, 0.3}
+            ReportRun.AssertShows(report, expected, 0.000001)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The hybrid valuation model (171 and its twin 372) of y = 3 sqrt(x1) on eight rows, with group 0
+    ''' the factor x1 ^ b1 (bounds 0 to 2) and the additive term b2 x2 on a column of ones (bounds 0
+    ''' to 10): the model x1 ^ b1 * b2 fits exactly at b1 = 0.5, b2 = 3, the
+    ''' predicted values' mean that of 3 sqrt(1 .. 8), 6.114750, their largest 3 sqrt 8 = 8.485281.
+    ''' </summary>
+    <Fact>
+    Public Sub HybridModelFitsPowerAndScale()
+        Dim rows(7)() As String
+        For k As Integer = 0 To 7
+            rows(k) = {CStr(k + 1), "1", (3 * Math.Sqrt(k + 1)).ToString("R", Globalization.CultureInfo.InvariantCulture)}
+        Next
+        ' Value C3; group 0 terms C1 (type 2) and C2 (type 0) with lower, start and upper bounds;
+        ' the compass search's width 0.1, narrowing by 0.5 to 1E-8; one annealing stage after it,
+        ' stopping at a mean absolute error of 0.0001 percent.
+        Dim settings = ReportRun.Cells(1, "3", 2, 0, 3, "1", 4, 2, 5, "0 1 2", 6, 0, 7, "2", 8, 0, 9, "0 1 10",
+            346, 0.1, 347, 0.5, 348, 0.00000001, 349, 0.001, 350, 100000, 369, 1, 403, 1, 404, 1, 405, 0.5, 406, 0.000001, 407, 0.0000001,
+            409, 1, 410, 0.0001, 412, 5, 381, 1, 352, 6, 354, 6, 353, 1, 355, 1, 356, 1, 357, 1, 358, 1, 359, 1, 361, 1, 437, 6)
+        For Each run As Action(Of FENBEFEN.PanelFrm) In {Sub(panel) Call New ScatterReportBuilder().BuildReport(171, settings, panel), Sub(panel) Call New ReportBuilder25().RunEstimation(372, settings, panel)}
+            Dim report = ReportRun.Report(rows, run)
+            ReportRun.AssertShows(report, 0.5, 0.000001)
+            ReportRun.AssertShows(report, 8.485281, 0.000001)
+            ReportRun.AssertShows(report, 6.11475, 0.000001)
+        Next
+    End Sub
+
+End Class
