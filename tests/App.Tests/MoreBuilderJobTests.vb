@@ -100,4 +100,20 @@ Public Class MoreBuilderJobTests
         Next
     End Sub
 
+    ''' <summary>
+    ''' The multiple regression twin (156, ReportBuilder6) of y on x = 1 .. 6, y 2.1 3.9 6.2 7.8
+    ''' 10.1 11.8 (scipy's linregress): intercept 0.113333, slope 1.962857 with standard error
+    ''' 0.042121, R squared 0.998161, residual sum of squares 0.124190, F 2171.6365.
+    ''' </summary>
+    <Fact>
+    Public Sub RegressionTwinFitsLine()
+        Dim rows()() As String = {({"1", "2.1"}), ({"2", "3.9"}), ({"3", "6.2"}), ({"4", "7.8"}), ({"5", "10.1"}), ({"6", "11.8"})}
+        ' Dependent C2, independent C1, alpha 0.05, the report sections on (as the twin's test).
+        Dim cells = ReportRun.Cells(204, "2", 205, "1", 207, 0.05, 100, 0.05, 198, 1, 199, 1, 212, 1, 213, 1, 214, 1, 215, 1, 216, 1, 217, 1, 218, 1, 219, 1, 220, 1, 221, 1, 222, 1, 223, 1, 224, 1, 225, 1, 226, 1, 227, 1, 228, 1, 229, 1, 230, 1, 242, 1, 255, 1, 256, 1, 257, 1, 258, 1, 288, 1, 361, 1)
+        Dim report = ReportRun.Report(rows, Sub(panel) Call New ReportBuilder6().BuildModel(156, cells, panel))
+        For Each expected In {0.113333, 1.962857, 0.042121, 0.998161, 0.12419, 2171.6365}
+            ReportRun.AssertShows(report, expected, 0.000001 + expected * 0.000001)
+        Next
+    End Sub
+
 End Class
