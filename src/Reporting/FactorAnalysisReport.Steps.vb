@@ -71,7 +71,8 @@ Partial Friend NotInheritable Class FactorAnalysisReport
         ReportSettings.PageLayout.OutputWidth = 4 + columns
         Call MatrixPrinter.ResetPrintType(PrintSpec)
         PrintSpec.Page = Document.Ptt
-        PrintSpec.SectionTitle = "Score Coefficients"
+        ' No message of the procedure names this table, so it has no title.
+        PrintSpec.SectionTitle = ""
         PrintSpec.Dbl = DecimalPlaces
         For ItemIndex = 1 To 6
             PrintSpec.ColFormat(ItemIndex) = StringTable.GetString(892355)
