@@ -6,31 +6,19 @@ Partial Friend NotInheritable Class ControlChartCalculator2
     ''' the limits, the centre line and the target and spec lines, as XbarChartCalculator draws it.
     ''' </summary>
     Private Sub PlotEwmaXbar()
-        If _chartParams.obscount < 1 Then Exit Sub
-        Dim LS As ScatterPlots.LabelSubstitutesType
-        Dim XbarPlt(9) As DensityPlotTypes.QCPlotLineDataType
-        Try
-            For i As Integer = 0 To 9
-                XbarPlt(i).Initialize(1)
-            Next
-            For _currentIndex = 1 To _chartParams.obscount
-                For i As Integer = 1 To _xbarPoints(_currentIndex).NumRawData
-                    DensityPlotTypes.AddPlotPoint(_currentIndex, _xbarPoints(_currentIndex).RawData(i), XbarPlt(0).Groups(1))
-                Next
-                DensityPlotTypes.AddXbarPoints(_currentIndex, _xbarPoints(_currentIndex).Ewmaxbar, -1.7E+308, -1.7E+308, _chartParams.PrimaryFlag = 0 OrElse (_xbarPoints(_currentIndex).Ewmaxbar > _xbarPoints(_currentIndex).ExLimits.Upper Or _xbarPoints(_currentIndex).Ewmaxbar < _xbarPoints(_currentIndex).ExLimits.Lower), XbarPlt(1).Groups(1), _xbarPoints(_currentIndex).Xruns, _pointLabels(_currentIndex), _columnNames(_currentIndex))
-                If _chartParams.PrimaryFlag <> 0 Then DensityPlotTypes.AddPlotPoint(_currentIndex, _xbarPoints(_currentIndex).ExLimits.Lower, _xbarPoints(_currentIndex).ExLimits.Upper, XbarPlt(4).Groups(1))
-                DensityPlotTypes.AddPlotPoint(_currentIndex, _chartParams.XCenter(Math.Abs(_xbarPoints(_currentIndex).Segment)), XbarPlt(2).Groups(1))
-            Next
-            AddTargetLines(XbarPlt(9))
-            SetAxisTitles(LS, 372723)
-            DensityPlotTypes.RenderPlot(DensityPlotTypes.PlotLineStyles.Primary, _chartParams.obscount, XbarPlt, LS, 68, 69, _chartNumbers(_chartCount), _labelTexts, _blockTotal, _blockText, _chartFields, _panelForm, 0)
-        Catch ex As Exception
-            _errorMessage = StringTable.GetString(987337)
-        End Try
+        PlotSmoothedMeans(Function(p) p.Ewmaxbar, Function(p) p.ExLimits, DensityPlotTypes.PlotLineStyles.Primary, 372723, 68, 69, 987337)
     End Sub
 
     ''' <summary>The moving average of the means with its limits (MaLimits), drawn as PlotEwmaXbar draws the EWMA.</summary>
     Private Sub PlotMovingAverage()
+        PlotSmoothedMeans(Function(p) p.MA, Function(p) p.MaLimits, DensityPlotTypes.PlotLineStyles.Secondary, 372927, 72, 73, 987404)
+    End Sub
+
+    ''' <summary>
+    ''' Draws the raw values and each point's smoothed mean (value) flagged outside its limits, the
+    ''' limits, the centre line and the target and spec lines; errorId names a failure.
+    ''' </summary>
+    Private Sub PlotSmoothedMeans(ByVal value As Func(Of ChartTypes.Xbartype, Double), ByVal limits As Func(Of ChartTypes.Xbartype, ChartTypes.LimitsType), ByVal kind As DensityPlotTypes.PlotLineStyles, ByVal titleId As Integer, ByVal style As Integer, ByVal edit As Integer, ByVal errorId As Integer)
         If _chartParams.obscount < 1 Then Exit Sub
         Dim LS As ScatterPlots.LabelSubstitutesType
         Dim XbarPlt(9) As DensityPlotTypes.QCPlotLineDataType
@@ -39,18 +27,19 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                 XbarPlt(i).Initialize(1)
             Next
             For _currentIndex = 1 To _chartParams.obscount
-                For i As Integer = 1 To _xbarPoints(_currentIndex).NumRawData
-                    DensityPlotTypes.AddPlotPoint(_currentIndex, _xbarPoints(_currentIndex).RawData(i), XbarPlt(0).Groups(1))
+                Dim point As ChartTypes.Xbartype = _xbarPoints(_currentIndex)
+                For i As Integer = 1 To point.NumRawData
+                    DensityPlotTypes.AddPlotPoint(_currentIndex, point.RawData(i), XbarPlt(0).Groups(1))
                 Next
-                DensityPlotTypes.AddXbarPoints(_currentIndex, _xbarPoints(_currentIndex).MA, -1.7E+308, -1.7E+308, _chartParams.PrimaryFlag = 0 OrElse (_xbarPoints(_currentIndex).MA > _xbarPoints(_currentIndex).MaLimits.Upper Or _xbarPoints(_currentIndex).MA < _xbarPoints(_currentIndex).MaLimits.Lower), XbarPlt(1).Groups(1), _xbarPoints(_currentIndex).Xruns, _pointLabels(_currentIndex), _columnNames(_currentIndex))
-                If _chartParams.PrimaryFlag <> 0 Then DensityPlotTypes.AddPlotPoint(_currentIndex, _xbarPoints(_currentIndex).MaLimits.Lower, _xbarPoints(_currentIndex).MaLimits.Upper, XbarPlt(4).Groups(1))
-                DensityPlotTypes.AddPlotPoint(_currentIndex, _chartParams.XCenter(Math.Abs(_xbarPoints(_currentIndex).Segment)), XbarPlt(2).Groups(1))
+                DensityPlotTypes.AddXbarPoints(_currentIndex, value(point), -1.7E+308, -1.7E+308, _chartParams.PrimaryFlag = 0 OrElse (value(point) > limits(point).Upper Or value(point) < limits(point).Lower), XbarPlt(1).Groups(1), point.Xruns, _pointLabels(_currentIndex), _columnNames(_currentIndex))
+                If _chartParams.PrimaryFlag <> 0 Then DensityPlotTypes.AddPlotPoint(_currentIndex, limits(point).Lower, limits(point).Upper, XbarPlt(4).Groups(1))
+                DensityPlotTypes.AddPlotPoint(_currentIndex, _chartParams.XCenter(Math.Abs(point.Segment)), XbarPlt(2).Groups(1))
             Next
             AddTargetLines(XbarPlt(9))
-            SetAxisTitles(LS, 372927)
-            DensityPlotTypes.RenderPlot(DensityPlotTypes.PlotLineStyles.Secondary, _chartParams.obscount, XbarPlt, LS, 72, 73, _chartNumbers(_chartCount), _labelTexts, _blockTotal, _blockText, _chartFields, _panelForm, 0)
+            SetAxisTitles(LS, titleId)
+            DensityPlotTypes.RenderPlot(kind, _chartParams.obscount, XbarPlt, LS, style, edit, _chartNumbers(_chartCount), _labelTexts, _blockTotal, _blockText, _chartFields, _panelForm, 0)
         Catch ex As Exception
-            _errorMessage = StringTable.GetString(987404)
+            _errorMessage = StringTable.GetString(errorId)
         End Try
     End Sub
 
