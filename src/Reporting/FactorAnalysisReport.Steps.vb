@@ -71,8 +71,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
         ReportSettings.PageLayout.OutputWidth = 4 + columns
         Call MatrixPrinter.ResetPrintType(PrintSpec)
         PrintSpec.Page = Document.Ptt
-        ' No message of the procedure names this table, so it has no title.
-        PrintSpec.SectionTitle = ""
+        PrintSpec.SectionTitle = "Score Coefficients"
         PrintSpec.Dbl = DecimalPlaces
         For ItemIndex = 1 To 6
             PrintSpec.ColFormat(ItemIndex) = StringTable.GetString(892355)
