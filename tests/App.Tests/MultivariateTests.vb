@@ -10,14 +10,7 @@ Public Class MultivariateTests
 
     ''' <summary>Types the rows, opens the panel from item, lets setup set its fields, runs it and returns the report.</summary>
     Friend Shared Function RunFromNavigator(ByVal rows()() As String, ByVal item As Func(Of FENBEFEN.PassForm, ToolStripMenuItem), ByVal id As Integer, ByVal setup As Action(Of FENBEFEN.PanelFrm)) As String
-        Dim sheet = AppContext.ActiveDocument.MainWindow.DataSheet
-        AppContext.ActiveDocument.MainWindow.Show()
-        sheet.ClearRange(-1, -1, -1, -1, False)
-        For r As Integer = 0 To rows.Length - 1
-            For c As Integer = 0 To rows(r).Length - 1
-                sheet.SetText(r, c, rows(r)(c))
-            Next
-        Next
+        ReportRun.TypeRows(rows)
         MenuSetup.ShowPassForm()
         item(AppContext.ActiveDocument.PassWindow).PerformClick()
         Dim panel As FENBEFEN.PanelFrm = ReportSettings.PanelForms(id)

@@ -23,14 +23,7 @@ Friend Module ReportRun
 
     ''' <summary>Types the rows into the sheet, runs the builder and returns the report's text.</summary>
     Function Report(ByVal rows()() As String, ByVal run As Action(Of FENBEFEN.PanelFrm)) As String
-        AppContext.ActiveDocument.MainForm.Show()
-        Dim sheet = AppContext.ActiveDocument.Grid.DataSheet
-        sheet.ClearRange(-1, -1, -1, -1, False)
-        For r As Integer = 0 To rows.Length - 1
-            For c As Integer = 0 To rows(r).Length - 1
-                sheet.SetText(r, c, rows(r)(c))
-            Next
-        Next
+        TypeRows(rows)
         ' A message box the run shows is closed, so a failing run ends without its report.
         Using closer As New Timer With {.Interval = 500}
             AddHandler closer.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList().ForEach(Sub(f) f.Close())
@@ -46,6 +39,18 @@ Friend Module ReportRun
         IO.File.Delete(path)
         Return text
     End Function
+
+    ''' <summary>Shows the main window and types the rows into its emptied data sheet.</summary>
+    Sub TypeRows(ByVal rows()() As String)
+        AppContext.ActiveDocument.MainForm.Show()
+        Dim sheet = AppContext.ActiveDocument.Grid.DataSheet
+        sheet.ClearRange(-1, -1, -1, -1, False)
+        For r As Integer = 0 To rows.Length - 1
+            For c As Integer = 0 To rows(r).Length - 1
+                sheet.SetText(r, c, rows(r)(c))
+            Next
+        Next
+    End Sub
 
     ''' <summary>Passes when the report shows a number within tolerance of the expected one.</summary>
     Sub AssertShows(ByVal report As String, ByVal expected As Double, ByVal tolerance As Double)
