@@ -1,0 +1,20 @@
+' Panel layouts that ButtonMetrics.DispatchRecord hands to this module, one Case a procedure id.
+' A layout the first commit lacks and that is not yet written throws NotImplementedException naming it.
+Namespace Reporting
+
+    Module HeadingRecordParser
+        Public Sub Parse(ByRef recordType As Integer, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
+            Select Case recordType
+                Case 161
+                    Throw New NotImplementedException("layout 161 (HeadingRecordParser) is not in this build")
+                Case 164
+                    Throw New NotImplementedException("layout 164 (HeadingRecordParser) is not in this build")
+                Case 165
+                    Throw New NotImplementedException("layout 165 (HeadingRecordParser) is not in this build")
+                Case 166
+                    Throw New NotImplementedException("layout 166 (HeadingRecordParser) is not in this build")
+            End Select
+        End Sub
+    End Module
+
+End Namespace

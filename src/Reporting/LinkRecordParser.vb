@@ -1,0 +1,14 @@
+' Panel layouts that ButtonMetrics.DispatchRecord hands to this module, one Case a procedure id.
+' A layout the first commit lacks and that is not yet written throws NotImplementedException naming it.
+Namespace Reporting
+
+    Module LinkRecordParser
+        Public Sub Parse(ByRef recordType As Integer, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
+            Select Case recordType
+                Case 121
+                    Throw New NotImplementedException("layout 121 (LinkRecordParser) is not in this build")
+            End Select
+        End Sub
+    End Module
+
+End Namespace
