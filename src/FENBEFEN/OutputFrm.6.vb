@@ -284,6 +284,11 @@ Partial Public NotInheritable Class OutputFrm
         ' AddHandler runs on every call, so running this method twice would fire the help handler
         ' twice.
         AddHandler Menu_Help_OutputHelp.Click, AddressOf OnHelpMenuItemClick
+        ' The Window and Help items and Macros > Play go to the program's menu handlers, as the main
+        ' window's do.
+        GridForm.AddMenuHandler(Menu_Window.DropDownItems, AddressOf MenuSetup.HandleWindowMenuClick)
+        GridForm.AddMenuHandler(Menu_Help.DropDownItems, AddressOf MenuSetup.HandleHelpMenuClick)
+        AddHandler Menu_Tools_Macros_Play.Click, AddressOf MenuSetup.HandleToolsMenuClick
     End Sub
 
     Private Sub OnRecentMenuOpening(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExportMenuItem2.DropDownOpening

@@ -1065,36 +1065,16 @@ Partial Public NotInheritable Class OutputFrm
         Me.menuViewMaintain = New System.Windows.Forms.ToolStripMenuItem()
         Me.menuViewFitToWidth = New System.Windows.Forms.ToolStripMenuItem()
         Me.FileMenu = New System.Windows.Forms.ToolStripMenuItem()
-        Me.SaveItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.PrintItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.CopyItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.FileSeparator = New System.Windows.Forms.ToolStripSeparator()
-        Me.OpenItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.CloseItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ExitItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ExitSeparator = New System.Windows.Forms.ToolStripSeparator()
         Me.EditMenu = New System.Windows.Forms.ToolStripMenuItem()
-        Me.UndoItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.RedoItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.EditSeparator = New System.Windows.Forms.ToolStripSeparator()
-        Me.CutItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.PasteItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.SelectAllItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.SearchSeparator = New System.Windows.Forms.ToolStripSeparator()
-        Me.FindItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ReplaceItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ReplaceSeparator = New System.Windows.Forms.ToolStripSeparator()
-        Me.OptionsItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.HelpItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.HelpMenu = New System.Windows.Forms.ToolStripMenuItem()
-        Me.AboutItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ContactItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ContactSeparator = New System.Windows.Forms.ToolStripSeparator()
-        Me.UpdateItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.CheckItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.CheckSeparator = New System.Windows.Forms.ToolStripSeparator()
         Me.ViewMenu = New System.Windows.Forms.ToolStripMenuItem()
-        Me.WindowMenu = New System.Windows.Forms.ToolStripMenuItem()
         Me.P_200_MacroHome = New System.Windows.Forms.ToolStripMenuItem()
         Me.Menu_Tools_Macros_Play = New System.Windows.Forms.ToolStripMenuItem()
         Me.Menu_Help_DemoVideo = New System.Windows.Forms.ToolStripMenuItem()
@@ -1635,46 +1615,20 @@ Partial Public NotInheritable Class OutputFrm
         Me.Menu_Window_Output = New System.Windows.Forms.ToolStripMenuItem()
         Me.Menu_Window_OutputGallery = New System.Windows.Forms.ToolStripMenuItem()
         Me.Menu_Window_Spreadsheet = New System.Windows.Forms.ToolStripMenuItem()
-        Me.BookmarkMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.CopyMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.CutMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ExitMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ExitMenuItem2 = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ExportMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ExportMenuItem2 = New System.Windows.Forms.ToolStripMenuItem()
         Me.FitPageMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.FitWidthMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.HelpMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ImportMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.OpenInNewWindowMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.OpenMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.PasteMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.PrintMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.PrintPreviewMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.SaveMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ShortcutMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.Zoom100MenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.Zoom125MenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.Zoom150MenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.Zoom200MenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.Zoom50MenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.Zoom75MenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ZoomMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.FifthMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.FirstMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.FourthMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuItem104 = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuItem113 = New System.Windows.Forms.ToolStripMenuItem()
-        Me.MenuItem121 = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuItem122 = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuItem132 = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuItem145 = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuItem156 = New System.Windows.Forms.ToolStripMenuItem()
-        Me.MenuItem163 = New System.Windows.Forms.ToolStripMenuItem()
-        Me.MenuItem175 = New System.Windows.Forms.ToolStripMenuItem()
-        Me.MenuItem211 = New System.Windows.Forms.ToolStripMenuItem()
-        Me.MenuItem35 = New System.Windows.Forms.ToolStripMenuItem()
-        Me.MenuItem47 = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuItem57 = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuItem69 = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuItem72 = New System.Windows.Forms.ToolStripMenuItem()
@@ -1683,8 +1637,6 @@ Partial Public NotInheritable Class OutputFrm
         Me.SecondMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.Separator73 = New System.Windows.Forms.ToolStripSeparator()
         Me.Separator8 = New System.Windows.Forms.ToolStripSeparator()
-        Me.SixthMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ThirdMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.WindowMenuItemOne = New System.Windows.Forms.ToolStripMenuItem()
         Me.WindowSeparatorFour = New System.Windows.Forms.ToolStripSeparator()
         Me.saveButton = New RENLEVO1.ButtonOrange()
@@ -1742,6 +1694,55 @@ Partial Public NotInheritable Class OutputFrm
         Me.ThirdLabel = New RENLEVO1.LabelNC()
         Me.EditContextMenu = New System.Windows.Forms.ContextMenuStrip()
         Me.PageContextMenu = New System.Windows.Forms.ContextMenuStrip()
+        ' The handlers' names for the menu items they serve.
+        Me.MenuItem121 = Me.Menu_File_Clear
+        Me.BookmarkMenuItem = Me.Menu_File_Open
+        Me.MenuItem47 = Me.Menu_File_NewWindow
+        Me.OpenInNewWindowMenuItem = Me.Menu_File_OpenInNewWindow
+        Me.FifthMenuItem = Me.Menu_File_OutputToGallery
+        Me.SixthMenuItem = Me.Menu_File_AutoAddToGallery
+        Me.SaveItem = Me.Menu_File_Save
+        Me.PrintItem = Me.Menu_File_SaveAs
+        Me.CopyItem = Me.Menu_File_Export
+        Me.ExitItem = Me.Menu_File_Print
+        Me.CloseItem = Me.Menu_File_PrintPreview
+        Me.MenuItem163 = Me.Menu_File_PageSetup
+        Me.MenuItem175 = Me.Menu_File_CreatePageBreaks
+        Me.OpenItem = Me.Menu_File_OutputOptions
+        Me.MenuItem211 = Me.Menu_File_CloseWindow
+        Me.ExitMenuItem = Me.Menu_File_Exit
+        Me.ExportMenuItem2 = Me.Menu_File_Recent
+        Me.UndoItem = Me.Menu_Edit_Undo
+        Me.RedoItem = Me.Menu_Edit_Redo
+        Me.CutItem = Me.Menu_Edit_Cut
+        Me.PasteItem = Me.Menu_Edit_Copy
+        Me.SelectAllItem = Me.Menu_Edit_Paste
+        Me.MenuItem35 = Me.Menu_Edit_Font
+        Me.FindItem = Me.Menu_Edit_Delete
+        Me.ReplaceItem = Me.Menu_Edit_SelectAll
+        Me.PrintPreviewMenuItem = Me.Menu_Edit_InsertBreak
+        Me.OptionsItem = Me.Menu_Edit_Find
+        Me.HelpItem = Me.Menu_Edit_Replace
+        Me.ExitMenuItem2 = Me.Menu_View_ToolBar
+        Me.UpdateItem = Me.Menu_View_StatusBar
+        Me.PrintMenuItem = Me.Menu_View_NavPane
+        Me.CheckItem = Me.Menu_View_HorizontalRuler
+        Me.AboutItem = Me.Menu_View_Normal
+        Me.ContactItem = Me.Menu_View_PageLayout
+        Me.SaveMenuItem = Me.Menu_View_Maintain
+        Me.OpenMenuItem = Me.Menu_View_FittoWidth
+        Me.FirstMenuItem = Me.Menu_View_FittoWidthHeight
+        Me.ExportMenuItem = Me.Menu_View_PrevPage
+        Me.ImportMenuItem = Me.Menu_View_NextPage
+        Me.ThirdMenuItem = Me.Menu_View_ExpandTreeview
+        Me.FourthMenuItem = Me.Menu_View_CollapseTreeview
+        Me.WindowMenu = Me.Menu_View_Zoom_25
+        Me.Zoom50MenuItem = Me.Menu_View_Zoom_50
+        Me.Zoom75MenuItem = Me.Menu_View_Zoom_75
+        Me.Zoom100MenuItem = Me.Menu_View_Zoom_100
+        Me.Zoom125MenuItem = Me.Menu_View_Zoom_125
+        Me.Zoom150MenuItem = Me.Menu_View_Zoom_150
+        Me.Zoom200MenuItem = Me.Menu_View_Zoom_200
         Me.MainMenu.SuspendLayout()
         CType(Me.ContentSplitter, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.ContentSplitter.Panel1.SuspendLayout()
@@ -1750,7 +1751,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'MainMenu
         '
-        Me.MainMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_File, Me.Menu_Edit, Me.Menu_View, Me.Menu_Help, Me.Menu_Window, Me.Menu_Tools, Me.Menu_Analysis, Me.Menu_Graphics, Me.BookmarkMenuItem, Me.CopyMenuItem, Me.CutMenuItem, Me.ExitMenuItem, Me.ExitMenuItem2, Me.ExportMenuItem, Me.ExportMenuItem2, Me.ImportMenuItem, Me.OpenInNewWindowMenuItem, Me.OpenMenuItem, Me.PasteMenuItem, Me.PrintMenuItem, Me.PrintPreviewMenuItem, Me.SaveMenuItem, Me.ShortcutMenuItem, Me.Zoom100MenuItem, Me.Zoom125MenuItem, Me.Zoom150MenuItem, Me.Zoom200MenuItem, Me.Zoom50MenuItem, Me.Zoom75MenuItem, Me.FifthMenuItem, Me.FirstMenuItem, Me.FourthMenuItem, Me.MenuItem104, Me.MenuItem113, Me.MenuItem121, Me.MenuItem122, Me.MenuItem132, Me.MenuItem163, Me.MenuItem175, Me.MenuItem211, Me.MenuItem35, Me.MenuItem47, Me.MenuItem57, Me.MenuItem69, Me.MenuItem72, Me.MenuItem87, Me.MenuItem92, Me.SecondMenuItem, Me.SixthMenuItem, Me.ThirdMenuItem, Me.WindowMenuItemOne})
+        Me.MainMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_File, Me.Menu_Edit, Me.Menu_View, Me.Menu_Analysis, Me.Menu_Graphics, Me.Menu_Tools, Me.Menu_Window, Me.Menu_Help})
         Me.MainMenu.Name = "MainMenu"
         '
         'ContextMenu_Edit
@@ -1775,13 +1776,12 @@ Partial Public NotInheritable Class OutputFrm
         '
         'Menu_File
         '
-        Me.Menu_File.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.menuFileRecent, Me.Menu_File_Save, Me.Menu_File_Export, Me.menuItem6, Me.Menu_File_OutputOptions, Me.Menu_File_Print, Me.Menu_File_Exit, Me.Menu_File_Recent, Me.Menu_File_Open, Me.Menu_File_OutputToGallery, Me.Menu_File_AutoAddToGallery, Me.ToolStripMenuItem7, Me.Menu_File_Clear, Me.ToolStripMenuItem9, Me.Menu_File_CloseWindow, Me.Menu_File_NewWindow, Me.ToolStripSeparator4, Me.ToolStripSeparator6, Me.ToolStripMenuItem8, Me.ToolStripMenuItem11, Me.Menu_File_PageSetup, Me.Menu_File_CreatePageBreaks, Me.menuFileOpen})
+        Me.Menu_File.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_File_Open, Me.Menu_File_OpenInNewWindow, Me.Menu_File_Recent, Me.separator4, Me.Menu_File_Save, Me.Menu_File_SaveAs, Me.Menu_File_Export, Me.menuItem6, Me.Menu_File_PageSetup, Me.Menu_File_PrintPreview, Me.Menu_File_Print, Me.menuItem10, Me.Menu_File_OutputOptions, Me.Menu_File_OutputToGallery, Me.Menu_File_AutoAddToGallery, Me.Menu_File_CreatePageBreaks, Me.toolStripMenuItem1, Me.Menu_File_Clear, Me.Menu_File_NewWindow, Me.Menu_File_CloseWindow, Me.ToolStripMenuItem7, Me.Menu_File_Exit})
         Me.Menu_File.Name = "Menu_File"
         Me.Menu_File.Text = "File"
         '
         'Menu_File_Save
         '
-        Me.Menu_File_Save.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_File_SaveAs})
         Me.Menu_File_Save.Name = "Menu_File_Save"
         Me.Menu_File_Save.Text = "Save"
         '
@@ -1811,7 +1811,6 @@ Partial Public NotInheritable Class OutputFrm
         '
         'Menu_File_Print
         '
-        Me.Menu_File_Print.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_File_PrintPreview, Me.menuItem10})
         Me.Menu_File_Print.Name = "Menu_File_Print"
         Me.Menu_File_Print.Text = "Print"
         '
@@ -1821,7 +1820,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'Menu_Edit
         '
-        Me.Menu_Edit.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_Edit_Undo, Me.Menu_Edit_Redo, Me.menuItem4, Me.Menu_Edit_Cut, Me.Menu_Edit_Copy, Me.Menu_Edit_Paste, Me.menuItem9, Me.Menu_Edit_Delete, Me.Menu_Edit_SelectAll, Me.menuItem13, Me.Menu_Edit_Find, Me.Menu_Edit_Replace, Me.Menu_Edit_InsertBreak, Me.Menu_Edit_Font, Me.ToolStripMenuItem10, Me.Menu_Edit_ShowBigPic, Me.menuEditInsertBreak})
+        Me.Menu_Edit.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_Edit_Undo, Me.Menu_Edit_Redo, Me.menuItem4, Me.Menu_Edit_Cut, Me.Menu_Edit_Copy, Me.Menu_Edit_Paste, Me.Menu_Edit_Delete, Me.Menu_Edit_SelectAll, Me.menuItem9, Me.Menu_Edit_Find, Me.Menu_Edit_Replace, Me.menuItem13, Me.Menu_Edit_InsertBreak, Me.Menu_Edit_Font})
         Me.Menu_Edit.Name = "Menu_Edit"
         Me.Menu_Edit.Text = "Edit"
         '
@@ -1884,7 +1883,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'Menu_View
         '
-        Me.Menu_View.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_View_Normal, Me.Menu_View_PageLayout, Me.menuItem8, Me.Menu_View_StatusBar, Me.Menu_View_HorizontalRuler, Me.menuItem19, Me.Menu_View_Zoom, Me.Menu_View_PrevPage, Me.Menu_View_NextPage, Me.Menu_View_NavPane, Me.Menu_View_ToolBar, Me.Menu_View_Maintain, Me.Menu_View_FittoWidth, Me.Menu_View_ExpandTreeview, Me.Menu_View_CollapseTreeview, Me.menuViewPrevPage, Me.menuViewNextPage, Me.toolStripSeparator5, Me.menuViewNavPane, Me.menuViewToolBar, Me.toolStripSeparator1, Me.menuViewMaintain, Me.menuViewFitToWidth})
+        Me.Menu_View.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_View_Normal, Me.Menu_View_PageLayout, Me.menuItem8, Me.Menu_View_ToolBar, Me.Menu_View_StatusBar, Me.Menu_View_HorizontalRuler, Me.Menu_View_NavPane, Me.menuItem19, Me.Menu_View_Zoom, Me.Menu_View_Maintain, Me.Menu_View_FittoWidth, Me.Menu_View_FittoWidthHeight, Me.ContactSeparator, Me.Menu_View_PrevPage, Me.Menu_View_NextPage, Me.WindowSeparatorFour, Me.Menu_View_ExpandTreeview, Me.Menu_View_CollapseTreeview})
         Me.Menu_View.Name = "Menu_View"
         Me.Menu_View.Text = "View"
         '
@@ -1994,7 +1993,7 @@ Partial Public NotInheritable Class OutputFrm
         'Menu_View_PrevPage
         '
         Me.Menu_View_PrevPage.Name = "Menu_View_PrevPage"
-        Me.Menu_View_PrevPage.Text = "Prev Page"
+        Me.Menu_View_PrevPage.Text = "Previous Page"
         '
         'Menu_View_NextPage
         '
@@ -2004,7 +2003,7 @@ Partial Public NotInheritable Class OutputFrm
         'Menu_View_NavPane
         '
         Me.Menu_View_NavPane.Name = "Menu_View_NavPane"
-        Me.Menu_View_NavPane.Text = "Nav Pane"
+        Me.Menu_View_NavPane.Text = "Navigation Pane"
         '
         'Menu_Edit_InsertBreak
         '
@@ -2039,23 +2038,22 @@ Partial Public NotInheritable Class OutputFrm
         'Menu_View_ToolBar
         '
         Me.Menu_View_ToolBar.Name = "Menu_View_ToolBar"
-        Me.Menu_View_ToolBar.Text = "Tool Bar"
+        Me.Menu_View_ToolBar.Text = "Toolbar"
         '
         'Menu_View_Maintain
         '
         Me.Menu_View_Maintain.Name = "Menu_View_Maintain"
-        Me.Menu_View_Maintain.Text = "Maintain"
+        Me.Menu_View_Maintain.Text = "Maintain Zoom"
         '
         'Menu_View_FittoWidth
         '
         Me.Menu_View_FittoWidth.Name = "Menu_View_FittoWidth"
-        Me.Menu_View_FittoWidth.Text = "Fitto Width"
+        Me.Menu_View_FittoWidth.Text = "Fit to Width"
         '
         'Menu_View_FittoWidthHeight
         '
-        Me.Menu_View_FittoWidthHeight.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ContextMenu_Edit_ShowBigPic})
         Me.Menu_View_FittoWidthHeight.Name = "Menu_View_FittoWidthHeight"
-        Me.Menu_View_FittoWidthHeight.Text = "Fitto Width Height"
+        Me.Menu_View_FittoWidthHeight.Text = "Fit to Width and Height"
         '
         'ContextMenu_Edit_ShowBigPic
         '
@@ -2064,7 +2062,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'Menu_Help
         '
-        Me.Menu_Help.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_Help_MoreHelp, Me.Menu_Help_Support, Me.Menu_Help_Citation, Me.Menu_Help_About, Me.ToolStripMenuItem4, Me.Menu_Help_LicenseKey, Me.Menu_Help_Updates, Me.Menu_Help_ReleaseNotes, Me.Menu_Help_ContactUs, Me.ToolStripMenuItem2, Me.ToolStripMenuItem6, Me.Menu_Help_Videos_OutputWindow, Me.Menu_Help_Videos_GettingStarted, Me.Menu_Help_Videos_AllVideos, Me.Menu_Help_GettingStartedWindow, Me.Menu_Help_DemoVideo, Me.Menu_Help_FeaturesVideo, Me.toolStripSeparator47, Me.toolStripMenuItem3, Me.menuHelpVideosOutputWindow, Me.menuHelpVideosGettingStarted, Me.toolStripSeparator49, Me.menuHelpVideosAllVideos, Me.menuHelpGettingStartedWindow, Me.Menu_Help_OutputHelp, Me.Menu_Help_PurchaseInfo})
+        Me.Menu_Help.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_Help_OutputHelp, Me.Menu_Help_MoreHelp, Me.ToolStripMenuItem4, Me.Menu_Help_DemoVideo, Me.Menu_Help_FeaturesVideo, Me.ToolStripMenuItem2, Me.Menu_Help_Support, Me.Menu_Help_Updates, Me.Menu_Help_ReleaseNotes, Me.Menu_Help_PurchaseInfo, Me.Menu_Help_LicenseKey, Me.Menu_Help_Citation, Me.ToolStripMenuItem6, Me.Menu_Help_About})
         Me.Menu_Help.Name = "Menu_Help"
         Me.Menu_Help.Text = "Help"
         '
@@ -2121,7 +2119,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'Menu_Window
         '
-        Me.Menu_Window.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripMenuItem5, Me.Menu_Window_Separator2, Me.Menu_Window_Favorites, Me.Menu_Window_Recent, Me.Menu_Window_Separator, Me.Menu_Window_Last1, Me.Menu_Window_Last2, Me.Menu_Window_Last3, Me.Menu_Window_Last4, Me.Menu_Window_Last5, Me.Menu_Window_Last6, Me.Menu_Window_PASSHome, Me.Menu_Window_Output, Me.Menu_Window_Spreadsheet})
+        Me.Menu_Window.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_Window_PASSHome, Me.Menu_Window_Spreadsheet, Me.Menu_Window_Output, Me.Menu_Window_OutputGallery})
         Me.Menu_Window.Name = "Menu_Window"
         Me.Menu_Window.Text = "Window"
         '
@@ -2289,7 +2287,6 @@ Partial Public NotInheritable Class OutputFrm
         '
         'Menu_Edit_ShowBigPic
         '
-        Me.Menu_Edit_ShowBigPic.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ContextMenu_Edit_Undo, Me.ContextMenu_Edit_Redo, Me.ToolStripSeparator3, Me.ToolStripSeparator7, Me.ToolStripSeparator8, Me.ContextMenu_Edit_Font, Me.ToolStripSeparator9, Me.ContextMenu_Edit_Delete, Me.ContextMenu_Edit_SelectAll, Me.ContextMenu_Edit_InsertBreak, Me.ToolStripSeparator10, Me.ContextMenu_Edit_Find, Me.ContextMenu_Edit_Replace, Me.ToolStripMenuItem12, Me.ContextMenu_TreeView_ExpandHeadings, Me.ContextMenu_TreeView_CollapseHeadings})
         Me.Menu_Edit_ShowBigPic.Name = "Menu_Edit_ShowBigPic"
         Me.Menu_Edit_ShowBigPic.Text = "Show Big Pic"
         '
@@ -2379,7 +2376,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'Menu_Tools
         '
-        Me.Menu_Tools.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_Tools_Calculators, Me.Menu_Tools_Macros, Me.Menu_Tools_BoxCoxTransformation, Me.Menu_Tools_ClustRand, Me.Menu_Tools_Data, Me.menuToolsBoxCoxTransformation})
+        Me.Menu_Tools.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_Tools_Calculators, Me.Menu_Tools_Macros, Me.Menu_Tools_BoxCoxTransformation, Me.Menu_Tools_ClustRand, Me.Menu_Tools_Data})
         Me.Menu_Tools.Name = "Menu_Tools"
         Me.Menu_Tools.Text = "Tools"
         '
@@ -2420,7 +2417,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'Menu_Tools_Macros
         '
-        Me.Menu_Tools_Macros.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_Tools_Macros_Play})
+        Me.Menu_Tools_Macros.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.P_200_MacroHome, Me.Menu_Tools_Macros_Play})
         Me.Menu_Tools_Macros.Name = "Menu_Tools_Macros"
         Me.Menu_Tools_Macros.Text = "Macros"
         '
@@ -5712,7 +5709,6 @@ Partial Public NotInheritable Class OutputFrm
         '
         'menuFileOpen
         '
-        Me.menuFileOpen.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_File_OpenInNewWindow, Me.toolStripMenuItem1})
         Me.menuFileOpen.Name = "menuFileOpen"
         Me.menuFileOpen.Text = "Open"
         '
@@ -5732,7 +5728,6 @@ Partial Public NotInheritable Class OutputFrm
         '
         'menuViewFitToWidth
         '
-        Me.menuViewFitToWidth.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_View_FittoWidthHeight, Me.FileMenu, Me.SaveItem, Me.PrintItem, Me.CopyItem, Me.FileSeparator, Me.OpenItem, Me.CloseItem, Me.ExitItem, Me.ExitSeparator, Me.EditMenu, Me.UndoItem, Me.RedoItem, Me.EditSeparator, Me.CutItem, Me.PasteItem, Me.SelectAllItem, Me.SearchSeparator, Me.FindItem, Me.ReplaceItem, Me.ReplaceSeparator, Me.OptionsItem, Me.HelpItem, Me.HelpMenu, Me.AboutItem, Me.ContactItem, Me.ContactSeparator, Me.UpdateItem, Me.CheckItem, Me.CheckSeparator, Me.ViewMenu, Me.WindowMenu, Me.P_200_MacroHome})
         Me.menuViewFitToWidth.Name = "menuViewFitToWidth"
         Me.menuViewFitToWidth.Text = "Fit To Width"
         '
@@ -5741,39 +5736,9 @@ Partial Public NotInheritable Class OutputFrm
         Me.FileMenu.Name = "FileMenu"
         Me.FileMenu.Text = "File Menu"
         '
-        'SaveItem
-        '
-        Me.SaveItem.Name = "SaveItem"
-        Me.SaveItem.Text = "Save"
-        '
-        'PrintItem
-        '
-        Me.PrintItem.Name = "PrintItem"
-        Me.PrintItem.Text = "Print"
-        '
-        'CopyItem
-        '
-        Me.CopyItem.Name = "CopyItem"
-        Me.CopyItem.Text = "Copy"
-        '
         'FileSeparator
         '
         Me.FileSeparator.Name = "FileSeparator"
-        '
-        'OpenItem
-        '
-        Me.OpenItem.Name = "OpenItem"
-        Me.OpenItem.Text = "Open"
-        '
-        'CloseItem
-        '
-        Me.CloseItem.Name = "CloseItem"
-        Me.CloseItem.Text = "Close"
-        '
-        'ExitItem
-        '
-        Me.ExitItem.Name = "ExitItem"
-        Me.ExitItem.Text = "Exit"
         '
         'ExitSeparator
         '
@@ -5784,91 +5749,26 @@ Partial Public NotInheritable Class OutputFrm
         Me.EditMenu.Name = "EditMenu"
         Me.EditMenu.Text = "Edit Menu"
         '
-        'UndoItem
-        '
-        Me.UndoItem.Name = "UndoItem"
-        Me.UndoItem.Text = "Undo"
-        '
-        'RedoItem
-        '
-        Me.RedoItem.Name = "RedoItem"
-        Me.RedoItem.Text = "Redo"
-        '
         'EditSeparator
         '
         Me.EditSeparator.Name = "EditSeparator"
-        '
-        'CutItem
-        '
-        Me.CutItem.Name = "CutItem"
-        Me.CutItem.Text = "Cut"
-        '
-        'PasteItem
-        '
-        Me.PasteItem.Name = "PasteItem"
-        Me.PasteItem.Text = "Paste"
-        '
-        'SelectAllItem
-        '
-        Me.SelectAllItem.Name = "SelectAllItem"
-        Me.SelectAllItem.Text = "Select All"
         '
         'SearchSeparator
         '
         Me.SearchSeparator.Name = "SearchSeparator"
         '
-        'FindItem
-        '
-        Me.FindItem.Name = "FindItem"
-        Me.FindItem.Text = "Find"
-        '
-        'ReplaceItem
-        '
-        Me.ReplaceItem.Name = "ReplaceItem"
-        Me.ReplaceItem.Text = "Replace"
-        '
         'ReplaceSeparator
         '
         Me.ReplaceSeparator.Name = "ReplaceSeparator"
-        '
-        'OptionsItem
-        '
-        Me.OptionsItem.Name = "OptionsItem"
-        Me.OptionsItem.Text = "Options"
-        '
-        'HelpItem
-        '
-        Me.HelpItem.Name = "HelpItem"
-        Me.HelpItem.Text = "Help"
         '
         'HelpMenu
         '
         Me.HelpMenu.Name = "HelpMenu"
         Me.HelpMenu.Text = "Help Menu"
         '
-        'AboutItem
-        '
-        Me.AboutItem.Name = "AboutItem"
-        Me.AboutItem.Text = "About"
-        '
-        'ContactItem
-        '
-        Me.ContactItem.Name = "ContactItem"
-        Me.ContactItem.Text = "Contact"
-        '
         'ContactSeparator
         '
         Me.ContactSeparator.Name = "ContactSeparator"
-        '
-        'UpdateItem
-        '
-        Me.UpdateItem.Name = "UpdateItem"
-        Me.UpdateItem.Text = "Update"
-        '
-        'CheckItem
-        '
-        Me.CheckItem.Name = "CheckItem"
-        Me.CheckItem.Text = "Check"
         '
         'CheckSeparator
         '
@@ -5878,11 +5778,6 @@ Partial Public NotInheritable Class OutputFrm
         '
         Me.ViewMenu.Name = "ViewMenu"
         Me.ViewMenu.Text = "View Menu"
-        '
-        'WindowMenu
-        '
-        Me.WindowMenu.Name = "WindowMenu"
-        Me.WindowMenu.Text = "Window Menu"
         '
         'P_200_MacroHome
         '
@@ -7736,7 +7631,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'Menu_Analysis_CurveFitting
         '
-        Me.Menu_Analysis_CurveFitting.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.P_177_CurveFitGen_1, Me.p394FracPolyReg, Me.p306MicMent1, Me.P_017_CurveFitRPF, Me.P_018_CurveFitRPS, Me.P_020_CurveFitSF, Me.toolStripSeparator110, Me.P_356_RefInt, Me.toolStripSeparator12, Me.P_015_NonLinReg_1, Me.P_013_CurveFitRPFM, Me.P_014_CurveFitRPSM, Me.toolStripSeparator13, Me.P_011_FunctionPlot_2, Me.P_019_ScatPlotMatCF_1, Me.separator4})
+        Me.Menu_Analysis_CurveFitting.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.P_177_CurveFitGen_1, Me.p394FracPolyReg, Me.p306MicMent1, Me.P_017_CurveFitRPF, Me.P_018_CurveFitRPS, Me.P_020_CurveFitSF, Me.toolStripSeparator110, Me.P_356_RefInt, Me.toolStripSeparator12, Me.P_015_NonLinReg_1, Me.P_013_CurveFitRPFM, Me.P_014_CurveFitRPSM, Me.toolStripSeparator13, Me.P_011_FunctionPlot_2, Me.P_019_ScatPlotMatCF_1})
         Me.Menu_Analysis_CurveFitting.Name = "Menu_Analysis_CurveFitting"
         Me.Menu_Analysis_CurveFitting.Text = "Curve Fitting"
         '
@@ -8257,7 +8152,6 @@ Partial Public NotInheritable Class OutputFrm
         '
         'Menu_Help_OutputHelp
         '
-        Me.Menu_Help_OutputHelp.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.P_003_LogLin_2, Me.P_070_MHTest_1})
         Me.Menu_Help_OutputHelp.Name = "Menu_Help_OutputHelp"
         Me.Menu_Help_OutputHelp.Text = "Output Help"
         '
@@ -8552,11 +8446,10 @@ Partial Public NotInheritable Class OutputFrm
         'Menu_Window_PASSHome
         '
         Me.Menu_Window_PASSHome.Name = "Menu_Window_PASSHome"
-        Me.Menu_Window_PASSHome.Text = "PASS Home"
+        Me.Menu_Window_PASSHome.Text = "Home"
         '
         'Menu_Window_Output
         '
-        Me.Menu_Window_Output.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_Window_OutputSaved1, Me.Menu_Window_OutputSaved2, Me.Menu_Window_OutputSaved3, Me.Menu_Window_OutputSaved4, Me.Menu_Window_OutputSaved5, Me.ToolStripSeparator54, Me.Menu_Window_OutputGallery})
         Me.Menu_Window_Output.Name = "Menu_Window_Output"
         Me.Menu_Window_Output.Text = "Output"
         '
@@ -8568,12 +8461,7 @@ Partial Public NotInheritable Class OutputFrm
         'Menu_Window_Spreadsheet
         '
         Me.Menu_Window_Spreadsheet.Name = "Menu_Window_Spreadsheet"
-        Me.Menu_Window_Spreadsheet.Text = "Spreadsheet"
-        '
-        'BookmarkMenuItem
-        '
-        Me.BookmarkMenuItem.Name = "BookmarkMenuItem"
-        Me.BookmarkMenuItem.Text = "Bookmark"
+        Me.Menu_Window_Spreadsheet.Text = "Data"
         '
         'CopyMenuItem
         '
@@ -8584,26 +8472,6 @@ Partial Public NotInheritable Class OutputFrm
         '
         Me.CutMenuItem.Name = "CutMenuItem"
         Me.CutMenuItem.Text = "Cut"
-        '
-        'ExitMenuItem
-        '
-        Me.ExitMenuItem.Name = "ExitMenuItem"
-        Me.ExitMenuItem.Text = "Exit"
-        '
-        'ExitMenuItem2
-        '
-        Me.ExitMenuItem2.Name = "ExitMenuItem2"
-        Me.ExitMenuItem2.Text = "Exit2"
-        '
-        'ExportMenuItem
-        '
-        Me.ExportMenuItem.Name = "ExportMenuItem"
-        Me.ExportMenuItem.Text = "Export"
-        '
-        'ExportMenuItem2
-        '
-        Me.ExportMenuItem2.Name = "ExportMenuItem2"
-        Me.ExportMenuItem2.Text = "Export2"
         '
         'FitPageMenuItem
         '
@@ -8620,95 +8488,20 @@ Partial Public NotInheritable Class OutputFrm
         Me.HelpMenuItem.Name = "HelpMenuItem"
         Me.HelpMenuItem.Text = "Help"
         '
-        'ImportMenuItem
-        '
-        Me.ImportMenuItem.Name = "ImportMenuItem"
-        Me.ImportMenuItem.Text = "Import"
-        '
-        'OpenInNewWindowMenuItem
-        '
-        Me.OpenInNewWindowMenuItem.Name = "OpenInNewWindowMenuItem"
-        Me.OpenInNewWindowMenuItem.Text = "Open In New Window"
-        '
-        'OpenMenuItem
-        '
-        Me.OpenMenuItem.Name = "OpenMenuItem"
-        Me.OpenMenuItem.Text = "Open"
-        '
         'PasteMenuItem
         '
         Me.PasteMenuItem.Name = "PasteMenuItem"
         Me.PasteMenuItem.Text = "Paste"
-        '
-        'PrintMenuItem
-        '
-        Me.PrintMenuItem.Name = "PrintMenuItem"
-        Me.PrintMenuItem.Text = "Print"
-        '
-        'PrintPreviewMenuItem
-        '
-        Me.PrintPreviewMenuItem.Name = "PrintPreviewMenuItem"
-        Me.PrintPreviewMenuItem.Text = "Print Preview"
-        '
-        'SaveMenuItem
-        '
-        Me.SaveMenuItem.Name = "SaveMenuItem"
-        Me.SaveMenuItem.Text = "Save"
         '
         'ShortcutMenuItem
         '
         Me.ShortcutMenuItem.Name = "ShortcutMenuItem"
         Me.ShortcutMenuItem.Text = "Shortcut"
         '
-        'Zoom100MenuItem
-        '
-        Me.Zoom100MenuItem.Name = "Zoom100MenuItem"
-        Me.Zoom100MenuItem.Text = "Zoom100"
-        '
-        'Zoom125MenuItem
-        '
-        Me.Zoom125MenuItem.Name = "Zoom125MenuItem"
-        Me.Zoom125MenuItem.Text = "Zoom125"
-        '
-        'Zoom150MenuItem
-        '
-        Me.Zoom150MenuItem.Name = "Zoom150MenuItem"
-        Me.Zoom150MenuItem.Text = "Zoom150"
-        '
-        'Zoom200MenuItem
-        '
-        Me.Zoom200MenuItem.Name = "Zoom200MenuItem"
-        Me.Zoom200MenuItem.Text = "Zoom200"
-        '
-        'Zoom50MenuItem
-        '
-        Me.Zoom50MenuItem.Name = "Zoom50MenuItem"
-        Me.Zoom50MenuItem.Text = "Zoom50"
-        '
-        'Zoom75MenuItem
-        '
-        Me.Zoom75MenuItem.Name = "Zoom75MenuItem"
-        Me.Zoom75MenuItem.Text = "Zoom75"
-        '
         'ZoomMenuItem
         '
         Me.ZoomMenuItem.Name = "ZoomMenuItem"
         Me.ZoomMenuItem.Text = "Zoom"
-        '
-        'FifthMenuItem
-        '
-        Me.FifthMenuItem.Name = "FifthMenuItem"
-        Me.FifthMenuItem.Text = "Fifth"
-        '
-        'FirstMenuItem
-        '
-        Me.FirstMenuItem.Name = "FirstMenuItem"
-        Me.FirstMenuItem.Text = "First"
-        '
-        'FourthMenuItem
-        '
-        Me.FourthMenuItem.Name = "FourthMenuItem"
-        Me.FourthMenuItem.Text = "Fourth"
         '
         'MenuItem104
         '
@@ -8719,11 +8512,6 @@ Partial Public NotInheritable Class OutputFrm
         '
         Me.MenuItem113.Name = "MenuItem113"
         Me.MenuItem113.Text = "113"
-        '
-        'MenuItem121
-        '
-        Me.MenuItem121.Name = "MenuItem121"
-        Me.MenuItem121.Text = "121"
         '
         'MenuItem122
         '
@@ -8744,31 +8532,6 @@ Partial Public NotInheritable Class OutputFrm
         '
         Me.MenuItem156.Name = "MenuItem156"
         Me.MenuItem156.Text = "156"
-        '
-        'MenuItem163
-        '
-        Me.MenuItem163.Name = "MenuItem163"
-        Me.MenuItem163.Text = "163"
-        '
-        'MenuItem175
-        '
-        Me.MenuItem175.Name = "MenuItem175"
-        Me.MenuItem175.Text = "175"
-        '
-        'MenuItem211
-        '
-        Me.MenuItem211.Name = "MenuItem211"
-        Me.MenuItem211.Text = "211"
-        '
-        'MenuItem35
-        '
-        Me.MenuItem35.Name = "MenuItem35"
-        Me.MenuItem35.Text = "35"
-        '
-        'MenuItem47
-        '
-        Me.MenuItem47.Name = "MenuItem47"
-        Me.MenuItem47.Text = "47"
         '
         'MenuItem57
         '
@@ -8808,16 +8571,6 @@ Partial Public NotInheritable Class OutputFrm
         '
         Me.Separator8.Name = "Separator8"
         '
-        'SixthMenuItem
-        '
-        Me.SixthMenuItem.Name = "SixthMenuItem"
-        Me.SixthMenuItem.Text = "Sixth"
-        '
-        'ThirdMenuItem
-        '
-        Me.ThirdMenuItem.Name = "ThirdMenuItem"
-        Me.ThirdMenuItem.Text = "Third"
-        '
         'WindowMenuItemOne
         '
         Me.WindowMenuItemOne.Name = "WindowMenuItemOne"
@@ -8836,6 +8589,7 @@ Partial Public NotInheritable Class OutputFrm
         Me.ContentSplitter.Panel2.Controls.Add(Me.RulerBar)
         Me.ContentSplitter.Panel2.Controls.Add(Me.MainPanel)
         Me.ContentSplitter.Panel2.Controls.Add(Me.SecondPanel)
+        Me.ContentSplitter.Panel2.Controls.Add(Me.FooterPanel2)
         Me.SecondPanel.Name = "SecondPanel"
         '
         'saveButton
@@ -8935,26 +8689,33 @@ Partial Public NotInheritable Class OutputFrm
         '
         'ExitButton
         '
-        Me.ExitButton.Location = New System.Drawing.Point(1424, 2)
-        Me.ExitButton.Size = New System.Drawing.Size(90, 28)
+        Me.ExitButton.Location = New System.Drawing.Point(384, 1)
+        Me.ExitButton.Size = New System.Drawing.Size(28, 28)
+        Me.ExitButton.Text = "+"
         Me.ExitButton.Name = "ExitButton"
         '
         'FooterPanel2
         '
-        Me.FooterPanel2.Location = New System.Drawing.Point(1518, 2)
-        Me.FooterPanel2.Size = New System.Drawing.Size(100, 28)
+        Me.FooterPanel2.Dock = System.Windows.Forms.DockStyle.Bottom
+        Me.FooterPanel2.Height = 30
+        Me.FooterPanel2.Controls.Add(Me.TitleLabel)
+        Me.FooterPanel2.Controls.Add(Me.HelpButton)
+        Me.FooterPanel2.Controls.Add(Me.ZoomTrackBar)
+        Me.FooterPanel2.Controls.Add(Me.ExitButton)
+        Me.FooterPanel2.Controls.Add(Me.FormatComboBox)
         Me.FooterPanel2.Name = "FooterPanel2"
         '
         'FormatComboBox
         '
-        Me.FormatComboBox.Location = New System.Drawing.Point(1622, 2)
-        Me.FormatComboBox.Size = New System.Drawing.Size(160, 24)
+        Me.FormatComboBox.Location = New System.Drawing.Point(416, 3)
+        Me.FormatComboBox.Size = New System.Drawing.Size(70, 24)
         Me.FormatComboBox.Name = "FormatComboBox"
         '
         'HelpButton
         '
-        Me.HelpButton.Location = New System.Drawing.Point(1786, 2)
-        Me.HelpButton.Size = New System.Drawing.Size(90, 28)
+        Me.HelpButton.Location = New System.Drawing.Point(200, 1)
+        Me.HelpButton.Size = New System.Drawing.Size(28, 28)
+        Me.HelpButton.Text = "-"
         Me.HelpButton.Name = "HelpButton"
         '
         'LogoPictureBox
@@ -9064,8 +8825,8 @@ Partial Public NotInheritable Class OutputFrm
         '
         'TitleLabel
         '
-        Me.TitleLabel.Location = New System.Drawing.Point(3322, 2)
-        Me.TitleLabel.Size = New System.Drawing.Size(120, 20)
+        Me.TitleLabel.Location = New System.Drawing.Point(4, 6)
+        Me.TitleLabel.Size = New System.Drawing.Size(180, 20)
         Me.TitleLabel.Name = "TitleLabel"
         '
         'ZoomInButton
@@ -9076,8 +8837,8 @@ Partial Public NotInheritable Class OutputFrm
         '
         'ZoomTrackBar
         '
-        Me.ZoomTrackBar.Location = New System.Drawing.Point(3540, 2)
-        Me.ZoomTrackBar.Size = New System.Drawing.Size(120, 28)
+        Me.ZoomTrackBar.Location = New System.Drawing.Point(230, 1)
+        Me.ZoomTrackBar.Size = New System.Drawing.Size(150, 28)
         Me.ZoomTrackBar.Name = "ZoomTrackBar"
         Me.ZoomTrackBar.Minimum = 100
         Me.ZoomTrackBar.Maximum = 1900
@@ -9132,10 +8893,6 @@ Partial Public NotInheritable Class OutputFrm
         Me.MainPanel.Controls.Add(Me.ClearButton)
         Me.MainPanel.Controls.Add(Me.CollapseButton)
         Me.MainPanel.Controls.Add(Me.CommentPanel)
-        Me.MainPanel.Controls.Add(Me.ExitButton)
-        Me.MainPanel.Controls.Add(Me.FooterPanel2)
-        Me.MainPanel.Controls.Add(Me.FormatComboBox)
-        Me.MainPanel.Controls.Add(Me.HelpButton)
         Me.MainPanel.Controls.Add(Me.LogoPictureBox)
         Me.MainPanel.Controls.Add(Me.NavigationPanel)
         Me.MainPanel.Controls.Add(Me.NextButton)
@@ -9151,9 +8908,7 @@ Partial Public NotInheritable Class OutputFrm
         Me.MainPanel.Controls.Add(Me.ShortcutButton)
         Me.MainPanel.Controls.Add(Me.ShowGridCheckBox)
         Me.MainPanel.Controls.Add(Me.StatusLabel)
-        Me.MainPanel.Controls.Add(Me.TitleLabel)
         Me.MainPanel.Controls.Add(Me.ZoomInButton)
-        Me.MainPanel.Controls.Add(Me.ZoomTrackBar)
         Me.MainPanel.Controls.Add(Me.Button)
         Me.MainPanel.Controls.Add(Me.FirstButton)
         Me.MainPanel.Controls.Add(Me.FirstPanel)
