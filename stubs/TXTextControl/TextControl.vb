@@ -518,24 +518,21 @@ Namespace TXTextControl
 #Region "Printing"
 
         Public Sub Print(documentName As String)
-            Using doc As PrintDocument = CreatePrintDocument(documentName), dlg As New PrintDialog With {.Document = doc, .UseEXDialog = True}
-                If dlg.ShowDialog(Me) = DialogResult.OK Then doc.Print()
-            End Using
+            PrintOnPaper(documentName)
         End Sub
 
         Public Sub PrintPreview(documentName As String)
-            Using doc As PrintDocument = CreatePrintDocument(documentName), dlg As New PrintPreviewDialog With {.Document = doc}
-                dlg.ShowDialog(Me)
-            End Using
+            PaperDocument.ShowPages(Me, documentName, PrintOnPaper(documentName))
         End Sub
 
-        Private Function CreatePrintDocument(documentName As String) As PrintDocument
-            Dim doc As New PrintDocument With {.DocumentName = documentName}
-            doc.DefaultPageSettings.PaperSize = New PaperSize("Custom", _pageSize.Width, _pageSize.Height)
-            doc.DefaultPageSettings.Landscape = _landscape
-            AddHandler doc.BeginPrint, Sub(sender, e) _printedPage = 0
-            AddHandler doc.PrintPage, AddressOf PrintPage
-            Return doc
+        ''' <summary>Prints the pages on the stand-in printer (Printer.vb), which gives them back as pictures.</summary>
+        Private Function PrintOnPaper(documentName As String) As List(Of Bitmap)
+            Dim paper As Size = PageTwips()
+            Using doc As New PaperDocument(documentName, New Size(CInt(paper.Width / 14.4), CInt(paper.Height / 14.4)))
+                AddHandler doc.BeginPrint, Sub(sender, e) _printedPage = 0
+                AddHandler doc.PrintPage, AddressOf PrintPage
+                Return doc.PrintPictures()
+            End Using
         End Function
 
         Private Sub PrintPage(sender As Object, e As PrintPageEventArgs)
