@@ -21,7 +21,7 @@ Public Class MacroFrm
     End Sub
 
     Private Sub Button_Play_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button_Play.Click
-        Reporting.CommandDispatcher.PlayMacro()
+        If IO.File.Exists(TextBox_MacroFile.Text) Then Reporting.CommandDispatcher.PlayMacro(TextBox_MacroFile.Text)
     End Sub
 
 End Class

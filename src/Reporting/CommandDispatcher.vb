@@ -64,7 +64,18 @@ Module CommandDispatcher
     ''' panel's current settings.
     ''' </summary>
     Public Sub PlayMacro()
-        Dim runs As Integer() = _commands.Where(Function(c) c > 0 And c <= ReportSettings.ProcCount).ToArray()
+        PlayMacro(_commands)
+    End Sub
+
+    ''' <summary>
+    ''' Plays a macro file: the codes of a command log, one a line, played as the log is.
+    ''' </summary>
+    Public Sub PlayMacro(ByVal fileName As String)
+        PlayMacro(IO.File.ReadAllLines(fileName).Select(Function(line) CInt(Val(line))))
+    End Sub
+
+    Private Sub PlayMacro(ByVal commands As IEnumerable(Of Integer))
+        Dim runs As Integer() = commands.Where(Function(c) c > 0 And c <= ReportSettings.ProcCount).ToArray()
         ReportSettings.MacroRunning = 1
         Try
             For Each procId As Integer In runs
