@@ -6,6 +6,11 @@ Namespace FENBEFEN
 ''' </summary>
 Public Class ChiSquareFrm
 
+    ''' <summary>Closing the window frees its place among the procedures held in memory.</summary>
+    Private Sub OnFormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        Reporting.ReportSettings.Procs(Reporting.FormKind.ChiSquareCalc).InMemory = 0
+    End Sub
+
     Private Sub Button_Calculate_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button_Calculate.Click
         Dim chiSquare, n, df As Double
         TextBox_W.Text = ""

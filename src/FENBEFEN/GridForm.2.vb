@@ -233,6 +233,11 @@ Partial Public Class GridForm
         Next
     End Sub
 
+    ''' <summary>A name typed into the variable sheet heads its data sheet column, where the variable picker reads it.</summary>
+    Private Sub OnVariableSheetCellChanged(ByVal sender As Object, ByVal e As SheetViewEventArgs) Handles VariableSheetView.CellChanged
+        If e.Row = 0 Then DataSheetView.SetColumnLabel(0, e.Column, VariableSheetView.GetText(0, e.Column))
+    End Sub
+
     Private Sub OnSaveClick(ByVal sender As Object, ByVal e As EventArgs) Handles Menu_File_Save.Click
         Using dialog As New SaveFileDialog With {.Filter = DataFileFilter, .DefaultExt = "txt"}
             If dialog.ShowDialog(Me) = DialogResult.OK Then SaveDataFile(dialog.FileName)

@@ -5,6 +5,11 @@ Namespace FENBEFEN
 ''' </summary>
 Public Class MacroFrm
 
+    ''' <summary>Closing the window frees its place among the procedures held in memory.</summary>
+    Private Sub OnFormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        Reporting.ReportSettings.Procs(Reporting.FormKind.MacroCalc).InMemory = 0
+    End Sub
+
     Private Sub MacroFrm_Activated(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Activated
         TextBox_MacroFile.Text = Reporting.ReportSettings.DocumentInfo.MacroFileName
     End Sub

@@ -6,6 +6,11 @@ Namespace FENBEFEN
 ''' </summary>
 Public Class OddsRatioFrm
 
+    ''' <summary>Closing the window frees its place among the procedures held in memory.</summary>
+    Private Sub OnFormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        Reporting.ReportSettings.Procs(Reporting.FormKind.OddsRatioCalc).InMemory = 0
+    End Sub
+
     Private Sub Button_FromP2_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button_FromP2.Click
         Dim p1, p2 As Double
         If CalculatorFields.ReadValue(TextBox_P1.Text, p1) And CalculatorFields.ReadValue(TextBox_P2.Text, p2) Then ShowAll(p1, p2) Else ShowAll(0, 0)

@@ -6,6 +6,11 @@ Namespace FENBEFEN
 ''' </summary>
 Public Class ProbCalcFrm
 
+    ''' <summary>Closing the window frees its place among the procedures held in memory.</summary>
+    Private Sub OnFormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        Reporting.ReportSettings.Procs(Reporting.FormKind.ProbabilityCalc).InMemory = 0
+    End Sub
+
     Private Sub ProbCalcFrm_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         ComboBox_Distribution.SelectedIndex = 0
     End Sub

@@ -7,6 +7,11 @@ Namespace FENBEFEN
 ''' </summary>
 Public Class SigmaFrm
 
+    ''' <summary>Closing the window frees its place among the procedures held in memory.</summary>
+    Private Sub OnFormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        Reporting.ReportSettings.Procs(Reporting.FormKind.SigmaCalc).InMemory = 0
+    End Sub
+
     Private Sub Button_FromValues_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button_FromValues.Click
         Dim values As New List(Of Double)
         Dim value, sum, squares, mean As Double

@@ -6,6 +6,11 @@ Namespace FENBEFEN
 ''' </summary>
 Public Class SurviveFrm
 
+    ''' <summary>Closing the window frees its place among the procedures held in memory.</summary>
+    Private Sub OnFormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        Reporting.ReportSettings.Procs(Reporting.FormKind.SurviveCalc).InMemory = 0
+    End Sub
+
     Private Sub Button_FromHazard_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button_FromHazard.Click
         Dim hazard As Double
         If CalculatorFields.ReadValue(TextBox_Hazard.Text, hazard) Then ShowAll(hazard) Else ShowAll(0)

@@ -228,7 +228,8 @@ Partial Friend NotInheritable Class ImportModels
         Public HasFilter As Boolean
         Public Filter As FilterType
         Public ParseStates() As FormulaStateType
-        Public EvalData() As FormulaDataType
+        ''' <summary>One slot from the start: the filter's commands read slot 0 before any statement is parsed.</summary>
+        Public EvalData(0) As FormulaDataType
         Public IncludedCount As Integer
         Public ExcludedCount As Integer
         Public IsValid As Boolean
