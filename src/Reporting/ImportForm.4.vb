@@ -285,9 +285,10 @@ Partial Friend NotInheritable Class ImportForm
 
     Private Sub OnRowSettingsChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ChoiceBox.TextChanged, SecondChoiceBox.TextChanged
         ' Row settings are stored on SourceFile right away. The preview is only marked stale when
-        ' the file has a header row.
-        SourceFile.LinesPerObs = CInt(MathHelper.ParseValue(ChoiceBox.Text, 1))
-        SourceFile.VarNamesRow = CInt(MathHelper.ParseValue(SecondChoiceBox.Text, 0))
+        ' the file has a header row. A typed number is read as it is; a chosen entry, whose text is
+        ' hidden, by its place in the list (lines 1, 2, ...; names row none, 1, 2, ...).
+        SourceFile.LinesPerObs = CInt(MathHelper.ParseValue(ChoiceBox.Text, Math.Max(ChoiceBox.SelectedIndex, 0) + 1))
+        SourceFile.VarNamesRow = CInt(MathHelper.ParseValue(SecondChoiceBox.Text, Math.Max(SecondChoiceBox.SelectedIndex, 0)))
         If _hasHeaderRow Then
             IsDirty = True
             HighlightSelectedLine()

@@ -3,12 +3,16 @@
 
 Namespace RENLEVO1
 
-    ''' <summary>A panel with a one-pixel blue border; its Padding keeps the content inside it.</summary>
+    ''' <summary>
+    ''' A panel with a one-pixel blue border; its Padding keeps the content inside it. It fills its
+    ''' parent unless told otherwise (the forms' layouts leave that default out).
+    ''' </summary>
     Public Class PanelBlueBorder
         Inherits Panel
 
         Public Sub New()
             ResizeRedraw = True
+            Dock = DockStyle.Fill
         End Sub
 
         Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)

@@ -6,6 +6,10 @@ Namespace RENLEVO1
     ''' <summary>The panel that fills a form behind its content.</summary>
     Public Class PanelFormBack
         Inherits Panel
+
+        Public Sub New()
+            Dock = DockStyle.Fill
+        End Sub
     End Class
 
 End Namespace
