@@ -158,6 +158,7 @@ Module AxisUtil
             Using reference As New Bitmap(1, 1), g As Graphics = Graphics.FromImage(reference)
                 Dim hdc As IntPtr = g.GetHdc()
                 Try
+                    If Not BlankMetafile.PlatformRecords() Then Return BlankMetafile.Create(fileName, hdc)
                     Return New Metafile(fileName, hdc, EmfType.EmfPlusDual)
                 Finally
                     g.ReleaseHdc(hdc)

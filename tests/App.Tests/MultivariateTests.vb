@@ -4,7 +4,7 @@ Imports Reporting
 ''' Multivariate and regression-selection procedures run as a user runs them: data typed into the
 ''' sheet, the panel opened from the navigator's menu item, its fields set, Run, and the report
 ''' read back against values worked independently (numpy). Fields whose default text is hidden in
-''' the string table are cleared, and plots are switched off (a metafile cannot be read back here).
+''' the string table are cleared; the plots stay on.
 ''' </summary>
 Public Class MultivariateTests
 
@@ -29,12 +29,6 @@ Public Class MultivariateTests
         Return text
     End Function
 
-    Private Shared Sub Uncheck(ByVal panel As FENBEFEN.PanelFrm, ParamArray boxes() As Integer)
-        For Each box As Integer In boxes
-            panel.Checkbox1(box).CheckState = CheckState.Unchecked
-        Next
-    End Sub
-
     ''' <summary>
     ''' Canonical correlation (44) of (C1, C2) with (C3, C4, C5): canonical correlations 0.946456
     ''' and 0.539964; Wilks' lambda 0.073835, Rao's F 4.466982 on 6 and 10 df, p 0.018660.
@@ -51,7 +45,6 @@ Public Class MultivariateTests
                 p.Textbox1(21).Text = ""
                 p.Combobox1(6).Text = "8"
                 p.Combobox1(8).Text = "2"
-                Uncheck(p, 19)
             End Sub)
         ReportRun.AssertShows(report, 0.946456, 0.000001)
         ReportRun.AssertShows(report, 0.539964, 0.000001)
@@ -74,8 +67,6 @@ Public Class MultivariateTests
                 p.Textbox1(3).Text = ""
                 p.Textbox1(4).Text = ""
                 p.Combobox1(6).Text = "2"
-                ' The plot list's items are hidden in the string table: its cell is set to none.
-                p.ControlDefs(17).Values(0) = 0
             End Sub)
         ReportRun.AssertShows(report, 0.149502, 0.000001)
         ReportRun.AssertShows(report, 0.016611, 0.000001)
@@ -115,7 +106,6 @@ Public Class MultivariateTests
                 p.Combobox1(5).Text = "1"
                 p.Combobox1(6).Text = "2"
                 p.Combobox1(7).Text = "2"
-                Uncheck(p, 21, 22)
             End Sub)
         ReportRun.AssertShows(report, 1.44, 0.000001)
         ReportRun.AssertShows(report, 0.81, 0.000001)
@@ -136,7 +126,6 @@ Public Class MultivariateTests
                 p.Textbox1(2).Text = "2 3 4"
                 p.Textbox1(3).Text = ""
                 p.Combobox1(4).Text = "3"
-                Uncheck(p, 7)
             End Sub)
         ReportRun.AssertShows(report, 0.924625, 0.000001)
         ReportRun.AssertShows(report, 0.925809, 0.000001)
@@ -158,7 +147,6 @@ Public Class MultivariateTests
                 p.Textbox1(182).Text = ""
                 p.Textbox1(183).Text = ""
                 p.Combobox1(237).Text = "1"
-                Uncheck(p, 141, 142, 231, 232)
             End Sub)
         ReportRun.AssertShows(report, 0.4943, 0.00005)
         ReportRun.AssertShows(report, 1.041667, 0.000001)

@@ -4,7 +4,7 @@ Imports Reporting
 ''' Regression procedures run as a user runs them: data typed into the sheet, the panel opened
 ''' from the navigator's menu item, its fields set, Run, and the report read back against values
 ''' worked independently (python, exact fractions). Fields whose default text is hidden in the
-''' string table are cleared, and plots are switched off (a metafile cannot be read back here).
+''' string table are cleared; the plots stay on.
 ''' </summary>
 Public Class RegressionJobTests
 
@@ -28,8 +28,6 @@ Public Class RegressionJobTests
                 p.Textbox1(2).Text = "3"
                 p.Textbox1(3).Text = "2"
                 p.Textbox1(4).Text = "4 5"
-                p.Checkbox1(231).CheckState = CheckState.Unchecked
-                p.Checkbox1(232).CheckState = CheckState.Unchecked
             End Sub)
         ReportRun.AssertShows(report, 0.925481, 0.00005)
         ReportRun.AssertShows(report, 0.933091, 0.00005)
@@ -59,9 +57,6 @@ Public Class RegressionJobTests
                 p.Combobox1(12).Text = "5"
                 p.Combobox1(17).Text = "1"
                 p.Combobox1(18).Text = "0 1 2"
-                For Each k In {32, 33, 34, 35, 37}
-                    p.Checkbox1(k).CheckState = CheckState.Unchecked
-                Next
             End Sub)
         ReportRun.AssertShows(report, -20.66038, 0.005)
         ReportRun.AssertShows(report, 2.987663, 0.000001)
@@ -87,9 +82,6 @@ Public Class RegressionJobTests
                 p.Textbox1(49).Text = "0"
                 p.Combobox1(50).Text = "100"
                 p.Combobox1(54).Text = "95"
-                For Each k In {59, 60, 87, 88, 89, 90, 91, 107}
-                    p.Checkbox1(k).CheckState = CheckState.Unchecked
-                Next
             End Sub)
         ReportRun.AssertShows(report, 1.7, 0.00001)
         ReportRun.AssertShows(report, 2.3, 0.00001)
