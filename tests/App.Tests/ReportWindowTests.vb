@@ -102,12 +102,15 @@ Public Class ReportWindowTests
         window.textControl1.ResetContents()
         window.P_200_MacroHome.PerformClick()
         Dim macro = AppContext.ActiveDocument.StandAloneGraphMenu()
-        macro.TextBox_MacroFile.Text = IO.Path.GetTempFileName()
+        Dim path As String = IO.Path.GetTempFileName()
+        ' What Browse sets.
+        ReportSettings.DocumentInfo.MacroFileName = path
+        macro.TextBox_MacroFile.Text = path
         macro.Button_Play.PerformClick()
         Assert.Equal("", ReportText(window).Trim())
-        IO.File.WriteAllText(macro.TextBox_MacroFile.Text, "56")
+        IO.File.WriteAllText(path, "56")
         macro.Button_Play.PerformClick()
-        IO.File.Delete(macro.TextBox_MacroFile.Text)
+        IO.File.Delete(path)
         ReportRun.AssertShows(ReportText(window), 0.6, 0.0000001)
     End Sub
 
