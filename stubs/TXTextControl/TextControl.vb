@@ -540,8 +540,8 @@ Namespace TXTextControl
             Dim lay As LayoutResult = EnsureLayout()
             Dim g As Graphics = e.Graphics
             Dim top As Integer = (_printedPage - 1) * lay.Stride
-            g.PageUnit = GraphicsUnit.Inch
-            g.ScaleTransform(1 / 1440.0F, 1 / 1440.0F)
+            g.PageUnit = GraphicsUnit.Pixel
+            g.ScaleTransform(g.DpiX / 1440.0F, g.DpiY / 1440.0F)
             g.TranslateTransform(-e.PageSettings.HardMarginX * 14.4F, -e.PageSettings.HardMarginY * 14.4F - top)
             DrawHeader(g, lay, _printedPage)
             DrawContent(g, lay, top, top + lay.PageHeight, False)
