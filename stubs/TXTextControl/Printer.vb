@@ -41,12 +41,15 @@ Namespace TXTextControl
             Return controller.Pages
         End Function
 
-        ''' <summary>The print preview: the pages one under another in a window of their own.</summary>
+        ''' <summary>The print preview: the pages one under another in a window of their own, closed with its button or Esc.</summary>
         Friend Shared Sub ShowPages(owner As Control, title As String, pages As List(Of Bitmap))
-            Using preview As New Form With {.Text = title, .ClientSize = New Size(640, 800), .AutoScroll = True}
+            Using preview As New Form With {.Text = title, .ClientSize = New Size(640, 800), .AutoScroll = True},
+                  closeButton As New Button With {.Text = "Close", .DialogResult = DialogResult.Cancel, .Location = New Point(10, 10)}
+                preview.Controls.Add(closeButton)
+                preview.CancelButton = closeButton
                 For p As Integer = 0 To pages.Count - 1
                     preview.Controls.Add(New PictureBox With {.Image = pages(p), .SizeMode = PictureBoxSizeMode.Zoom, .BorderStyle = BorderStyle.FixedSingle,
-                                                              .Bounds = New Rectangle(10, 10 + p * 790, 600, 780)})
+                                                              .Bounds = New Rectangle(10, 45 + p * 790, 600, 780)})
                 Next
                 preview.ShowDialog(owner)
             End Using
