@@ -111,6 +111,9 @@ Public Class ReportWindowTests
         IO.File.WriteAllText(path, "56")
         macro.Button_Play.PerformClick()
         IO.File.Delete(path)
+        ' Both windows free their places among the six held.
+        macro.Close()
+        ReportSettings.PanelForms(56).Close()
         ReportRun.AssertShows(ReportText(window), 0.6, 0.0000001)
     End Sub
 
