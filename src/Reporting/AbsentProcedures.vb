@@ -404,13 +404,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 150.</summary>
-    Friend NotInheritable Class SurvivalReportBuilder
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (SurvivalReportBuilder) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 151.</summary>
     Friend NotInheritable Class ReportWriter2
         Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

@@ -100,9 +100,9 @@ Partial Module ChartTypes
         Dim Dbl As Double
         Dim DescPercentiles() As Integer
         Dim FlipCons As Double
-        Dim FmtChi2 As Double
-        Dim FmtPct As Double
-        Dim FmtRatio As Double
+        Dim FmtChi2 As String
+        Dim FmtPct As String
+        Dim FmtRatio As String
         Dim FmtTime As String
         Dim FormError As String
         Dim FreqVar As Integer

@@ -1,0 +1,41 @@
+Imports Reporting
+
+''' <summary>
+''' The survival, distribution-fit, curve-fit, meta-analysis, ROC and quality procedures run as a
+''' user runs them: rows typed into the sheet, the panel opened from the navigator's menu item, its
+''' fields set, Run, and the report read back against values worked by hand.
+''' </summary>
+Public Class SurvivalTests
+
+    ''' <summary>
+    ''' Kaplan-Meier (150) of two groups of five, time C1, status C2 (1 failed, 0 censored), group
+    ''' C3. Group 1 (failures at 1, 2, 4; censored at 3, 5): S = 0.8, 0.6, 0.3, Greenwood SE at 4
+    ''' 0.3 sqrt(1/20 + 1/12 + 1/2) = 0.238747. Log-rank: O1 = 3, E1 = 2.617460, V = 1.286997,
+    ''' chi-square 0.113704 on 1 df, p 0.735966.
+    ''' </summary>
+    <Fact>
+    Public Sub KaplanMeierOfTwoGroups()
+        Dim rows()() As String = {({"1", "1", "1"}), ({"2", "1", "1"}), ({"3", "0", "1"}), ({"4", "1", "1"}), ({"5", "0", "1"}),
+                                  ({"2", "1", "2"}), ({"3", "1", "2"}), ({"4", "1", "2"}), ({"6", "1", "2"}), ({"7", "0", "2"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_150_KapMeier_1, 150,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(2).Text = ""
+                p.Textbox1(3).Text = "2"
+                p.Combobox1(4).Text = "1"
+                p.Combobox1(5).Text = "0"
+                p.Textbox1(7).Text = "3"
+                p.Textbox1(8).Text = ""
+                p.Textbox1(78).Text = ""
+                For Each box In {18, 35, 85, 79}
+                    p.Combobox1(box).Text = "6"
+                Next
+            End Sub)
+        ReportRun.AssertShows(report, 0.3, 0.0000001)
+        ReportRun.AssertShows(report, 0.238747, 0.000001)
+        ReportRun.AssertShows(report, 2.61746, 0.000001)
+        ReportRun.AssertShows(report, 0.113704, 0.000001)
+        ReportRun.AssertShows(report, 0.735966, 0.000001)
+    End Sub
+
+End Class
