@@ -509,13 +509,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 262.</summary>
-    Friend NotInheritable Class SurvivalTableBuilder
-        Friend Sub LoadSurvivalReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (SurvivalTableBuilder) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 263.</summary>
     Friend NotInheritable Class SurvivalReportWriter
         Friend Sub WriteReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

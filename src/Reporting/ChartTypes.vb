@@ -98,7 +98,7 @@ Partial Module ChartTypes
         Dim CLAlphaStr As String
         Dim Cs() As Double
         Dim Dbl As Double
-        Dim DescPercentiles() As Integer
+        Dim DescPercentiles() As Double
         Dim FlipCons As Double
         Dim FmtChi2 As String
         Dim FmtPct As String
@@ -175,7 +175,7 @@ Partial Module ChartTypes
         Friend Function Clone() As Object Implements System.ICloneable.Clone
             Dim cloned As KMType = Me
             If Cs IsNot Nothing Then cloned.Cs = CType(Cs.Clone, Double())
-            If DescPercentiles IsNot Nothing Then cloned.DescPercentiles = CType(DescPercentiles.Clone, Integer())
+            If DescPercentiles IsNot Nothing Then cloned.DescPercentiles = CType(DescPercentiles.Clone, Double())
             If GOrder IsNot Nothing Then cloned.GOrder = CType(GOrder.Clone, Integer())
             If Group IsNot Nothing Then cloned.Group = CType(Group.Clone, Integer())
             If GroupLabels IsNot Nothing Then cloned.GroupLabels = CType(GroupLabels.Clone, String())

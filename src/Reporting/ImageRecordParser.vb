@@ -8,7 +8,37 @@ Namespace Reporting
                 Case 261
                     Throw New NotImplementedException("layout 261 (ImageRecordParser) is not in this build")
                 Case 262
-                    Throw New NotImplementedException("layout 262 (ImageRecordParser) is not in this build")
+                    ' Non-detects: the Kaplan-Meier cells that SurvivalReportBuilder.ReadPanel and
+                    ' SurvivalTableBuilder read.
+                    text = "Variables"
+                    count = 90
+                    ReDim lines(count)
+                    With calculator
+                        .Push(160, 200)
+                        lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Value variable", "", 0)
+                        lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Detected variable", "", 0)
+                        lines(4) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Detected code", "1", 0, 0, 110)
+                        lines(5) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Non-detect code", "0", 0, 0, 110)
+                        lines(7) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group variable", "", 0)
+                        lines(8) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Frequency variable", "", 0)
+                        lines(84) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Alpha", "0.05", 0, 0, 110)
+                        lines(11) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Report values", "", 0, 0, 240)
+                        lines(34) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Percentiles", "25 50 75", 0, 0, 240)
+                        lines(18) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Value decimals", "4", 0, 0, 110)
+                        lines(35) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Probability decimals", "4", 0, 0, 110)
+                        lines(85) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Test decimals", "4", 0, 0, 110)
+                        .Push(110, 110)
+                        lines(66) = .BuildCheckBox("Summary", 1, 0)
+                        lines(60) = .BuildCheckBox("Table", 1, 0)
+                        lines(87) = .BuildCheckBox("Tests", 1, 0)
+                        lines(90) = .BuildCheckBox("Scores", 1, 0)
+                        lines(59) = .BuildCheckBox("Values", 1, 0)
+                        lines(68) = .BuildCheckBox("Percentiles", 1, 0)
+                        lines(64) = .BuildCheckBox("Plot", 1, 0)
+                        lines(45) = .LinePlotCommand(PlotWriter.ChartState.Survival, 46, lines)
+                        lines(24) = .BuildCheckBox("All groups", 1, 0)
+                        lines(25) = .BuildCheckBox("Each group", 1, 0)
+                    End With
                 Case 263
                     Throw New NotImplementedException("layout 263 (ImageRecordParser) is not in this build")
             End Select

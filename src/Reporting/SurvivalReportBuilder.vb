@@ -48,7 +48,7 @@ Friend NotInheritable Class SurvivalReportBuilder
             message = _km.FormError
             GoTo L2
         End If
-        ReadTimes(_km, cells)
+        ReadTimes(_km, cells, _km.TMax)
         If _km.NMC > 0 Then LifeTableCalculator.ComputeRandomizationProbabilities(_km, _rows, panel)
         If CInt(cells(62).Values(0)) <> 0 Or CInt(cells(21).Values(0)) <> 0 Then
             ReportWriter3.BuildHazardTables(_km, _rows, Nothing)
@@ -126,6 +126,7 @@ L2:
         alpha = MathHelper.ReadDouble(cells(84).Values(0))
         If alpha <= 0 Or alpha >= 1 Then alpha = 0.05
         km.ZAlpha = NormalDistribution.ComputeNormalQuantile(1 - alpha / 2)
+        km.CLAlpha = CStr(alpha)
         km.CLAlphaStr = CStr(100 * (1 - alpha)) & "%"
         km.Dbl = If(CInt(cells(19).Values(0)) = 1, 0, 2)
         km.ValueLabels = CInt(cells(20).Values(0))
@@ -156,14 +157,14 @@ L2:
 
     ''' <summary>
     ''' The percentiles (cell 34, in percent) and report times (cell 11: a list, or a count of
-    ''' even steps up to the largest time) once the data are loaded.
+    ''' even steps up to span, the largest time) once the data are loaded.
     ''' </summary>
-    Friend Shared Sub ReadTimes(ByRef km As ChartTypes.KMType, ByRef cells() As ReportTypes.CellRecord)
+    Friend Shared Sub ReadTimes(ByRef km As ChartTypes.KMType, ByRef cells() As ReportTypes.CellRecord, ByVal span As Double)
         km.NumPercentiles = StringSplitter.ParseNumberList(1, CStr(cells(34).Values(0)), km.Percentiles, 1.0E-300, 100)
         For k As Integer = 1 To km.NumPercentiles
             km.Percentiles(k) = km.Percentiles(k) / 100
         Next
-        SpecParser.ParseRangeSpec(CStr(cells(11).Values(0)), km.TMax, km.NumRelTimes, km.RelTimes)
+        SpecParser.ParseRangeSpec(CStr(cells(11).Values(0)), span, km.NumRelTimes, km.RelTimes)
     End Sub
 
     ''' <summary>

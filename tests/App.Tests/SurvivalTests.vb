@@ -38,4 +38,29 @@ Public Class SurvivalTests
         ReportRun.AssertShows(report, 0.735966, 0.000001)
     End Sub
 
+    ''' <summary>
+    ''' Non-detects (262), value C1, detected C2 (1 detected, 0 below the limit), group C3. The
+    ''' values flipped (18 - x) make the non-detects right-censored: group 1 (detected 1, 3, 4, 6;
+    ''' non-detects 2, 5) steps 0.833333, 0.625, 0.416667 with Greenwood SE 0.221788 at 3. Log-rank
+    ''' on the flipped times: O1 = 4, E1 = 5.303788, chi-square 1.066801, p 0.301669.
+    ''' </summary>
+    <Fact>
+    Public Sub NonDetectsOfTwoGroups()
+        Dim rows()() As String = {({"1", "1", "1"}), ({"2", "0", "1"}), ({"3", "1", "1"}), ({"4", "1", "1"}), ({"5", "0", "1"}), ({"6", "1", "1"}),
+                                  ({"2", "1", "2"}), ({"3", "0", "2"}), ({"5", "1", "2"}), ({"6", "1", "2"}), ({"7", "1", "2"}), ({"8", "0", "2"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_262_NonDetects_1, 262,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(3).Text = "2"
+                p.Textbox1(7).Text = "3"
+                p.Combobox1(18).Text = "6"
+                p.Combobox1(35).Text = "6"
+                p.Combobox1(85).Text = "6"
+            End Sub)
+        ReportRun.AssertShows(report, 0.416667, 0.000001)
+        ReportRun.AssertShows(report, 0.221788, 0.000001)
+        ReportRun.AssertShows(report, 1.066801, 0.000001)
+        ReportRun.AssertShows(report, 0.301669, 0.000001)
+    End Sub
+
 End Class
