@@ -453,13 +453,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 181.</summary>
-    Friend NotInheritable Class PlotDataBuilder2
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (PlotDataBuilder2) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 182.</summary>
     Friend NotInheritable Class CrossOverReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -639,13 +632,6 @@ Namespace Reporting
     Partial Class SampleBuffer
         Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (SampleBuffer) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 180: the class is here, its entry is not.</summary>
-    Partial Class PlotBuilder
-        Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (PlotBuilder) is not in this build")
         End Sub
     End Class
 

@@ -24,8 +24,47 @@ Namespace Reporting
                 Case 179
                     Throw New NotImplementedException("layout 179 (CommentRecordParser) is not in this build")
                 Case 180
-                    Throw New NotImplementedException("layout 180 (CommentRecordParser) is not in this build")
+                    BuildMetaAnalysis(recordType, text, count, lines, calculator)
             End Select
+        End Sub
+
+        ''' <summary>
+        ''' The meta-analysis panels (180 means, 181 hazard ratios) with the cells PlotBuilder.LoadReport
+        ''' reads: the study columns, label and group variables, alpha, random effects, the report
+        ''' parts, their decimals and the plots.
+        ''' </summary>
+        Friend Sub BuildMetaAnalysis(ByVal recordType As Integer, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
+            Dim columns() As String = If(recordType = 181, {"Log hazard ratio", "Standard error"}, {"Treatment n", "Treatment mean", "Treatment SD", "Control n", "Control mean", "Control SD"})
+            text = "Variables"
+            count = 49
+            ReDim lines(count)
+            With calculator
+                .Push(160, 200)
+                For k As Integer = 1 To columns.Length
+                    lines(k) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, columns(k - 1), "", 0)
+                Next
+                lines(7) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Study label", "", 0)
+                lines(8) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group variable", "", 0)
+                lines(12) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Alpha", "0.05", 0, 0, 110)
+                lines(13) = .BuildCheckBox("Random effects", 0, 0)
+                lines(30) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Decimals", "4", 0, 0, 110)
+                lines(31) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Limit decimals", "4", 0, 0, 110)
+                lines(32) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Weight decimals", "1", 0, 0, 110)
+                .Push(110, 110)
+                If recordType = 180 Then lines(20) = .BuildCheckBox("Study data", 1, 0)
+                lines(21) = .BuildCheckBox("Estimates", 1, 0)
+                lines(22) = .BuildCheckBox("Heterogeneity", 1, 0)
+                lines(23) = .BuildCheckBox("Effect tests", 1, 0)
+                lines(24) = .BuildCheckBox("Notes", 0, 0)
+                lines(39) = .BuildCheckBox("Forest plot", 1, 0)
+                lines(40) = .ForestPlotCommand(If(recordType = 181, FENBEFEN.Enums._ForestSubType.HazardRatios, FENBEFEN.Enums._ForestSubType.Means), 41, lines)
+                If recordType = 180 Then
+                    lines(43) = .BuildCheckBox("Treatment against control", 1, 0)
+                    lines(44) = .ScatterPlotCommand(FENBEFEN.Enums._PlotSubType.ManyGroupsTrendLine, 45, lines)
+                End If
+                lines(47) = .BuildCheckBox("Estimate against precision", 1, 0)
+                lines(48) = .ScatterPlotCommand(FENBEFEN.Enums._PlotSubType.ManyGroupsTrendLine, 49, lines)
+            End With
         End Sub
     End Module
 

@@ -6,7 +6,7 @@ Namespace Reporting
         Public Sub BuildPage(ByRef recordType As Integer, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
             Select Case recordType
                 Case 181
-                    Throw New NotImplementedException("layout 181 (PageLayouts) is not in this build")
+                    CommentRecordParser.BuildMetaAnalysis(recordType, text, count, lines, calculator)
                 Case 182
                     Throw New NotImplementedException("layout 182 (PageLayouts) is not in this build")
                 Case 184

@@ -68,12 +68,12 @@ Partial Friend NotInheritable Class PlotBuilder
 
                         '   Fill in the row values
                         _rowValues(1) = .Sequence
-                        _rowValues(2) = CStr(.Fit.FirstTerm.Id) & StringTable.GetString(233980) & CStr(.Fit.SecondTerm.Id)
-                        _rowValues(3) = ValueFormatter.FormatValue(.Fit.FirstTerm.Estimate, _analysisInput.Format)
-                        _rowValues(4) = ValueFormatter.FormatValue(.Fit.SecondTerm.Estimate, _analysisInput.Format)
-                        _rowValues(5) = ValueFormatter.FormatValue(.Fit.Combined, _analysisInput.Format)
-                        _rowValues(6) = ValueFormatter.FormatValue(.Fit.FirstTerm.StdError, _analysisInput.Format)
-                        _rowValues(7) = ValueFormatter.FormatValue(.Fit.SecondTerm.StdError, _analysisInput.Format)
+                        _rowValues(2) = CStr(.Fit.Output.Count) & StringTable.GetString(233980) & CStr(.Fit.Input.Count)
+                        _rowValues(3) = ValueFormatter.FormatValue(.Fit.Output.Mean, _analysisInput.Format)
+                        _rowValues(4) = ValueFormatter.FormatValue(.Fit.Input.Mean, _analysisInput.Format)
+                        _rowValues(5) = ValueFormatter.FormatValue(.Fit.Span, _analysisInput.Format)
+                        _rowValues(6) = ValueFormatter.FormatValue(.Fit.Output.StdDev, _analysisInput.Format)
+                        _rowValues(7) = ValueFormatter.FormatValue(.Fit.Input.StdDev, _analysisInput.Format)
                         ' A row with Quality 1 is a limits row. Its estimate and error cells are
                         ' blanked, the upper limit goes in the combined column, and only six cells
                         ' are passed, so column 7 is left out.

@@ -80,8 +80,8 @@ Partial Friend NotInheritable Class PlotBuilder
                             ReportPrinter.ApplyFormatting(_plotHeader, 0, 0)
                         End If
                         _rowValues(1) = .Sequence
-                        _rowValues(2) = ValueFormatter.FormatValue(.Fit.Estimate, _analysisInput.Format)
-                        _rowValues(3) = ValueFormatter.FormatValue(.Fit.StdError, _analysisInput.Format)
+                        _rowValues(2) = ValueFormatter.FormatValue(.UpperLimits(1).Value, _analysisInput.Format)
+                        _rowValues(3) = ValueFormatter.FormatValue(.UpperLimits(1).SE, _analysisInput.Format)
                         _rowValues(4) = ValueFormatter.FormatValue(.UpperLimits(1).Lower, _analysisInput.Labels(_columnCursor))
                         _rowValues(5) = ValueFormatter.FormatValue(.UpperLimits(1).Upper, _analysisInput.Labels(_columnCursor))
                         _rowValues(6) = ValueFormatter.FormatValue(.Values(1), _analysisInput.Path)

@@ -69,15 +69,15 @@ Partial Friend NotInheritable Class PlotBuilder
 		For varnum = 1 To _analysisInput.Mode
 			' A row is plotted only when both Nobs and R are non-negative; a negative value in
 			' either drops it.
-			If (_plotGroups(varnum).Calibration.Nobs >= 0# And (_plotGroups(varnum).Calibration.R >= 0#)) Then
+			If (_plotGroups(varnum).Fit.Output.Count >= 0# And (_plotGroups(varnum).Fit.Input.Count >= 0#)) Then
 				NumObs = NumObs + 1
 				With PlotArray(NumObs)
 					.F = 1.0#
 					.Group = _plotGroups(varnum).Code
 					.Text = _plotGroups(varnum).Status.ToString
 					.W = 1.0#
-					.X = _plotGroups(varnum).Fit.TransX.Value
-					.Y = _plotGroups(varnum).Fit.TransY.Value
+					.X = _plotGroups(varnum).Fit.Input.Mean
+					.Y = _plotGroups(varnum).Fit.Output.Mean
 					.Z = _plotGroups(varnum).Deviation
 				End With
 			End If

@@ -38,9 +38,9 @@ Partial Friend NotInheritable Class PlotBuilder
 	Dim _columnIndex As Integer
 	Dim _lastColumn As Integer
 	Dim _rowsOnPage As Integer
-	Dim _analysisInput As AnalysisInput
+	Dim _analysisInput As ModelTypes2.ExperimentSettings
 	Dim _forestRows() As DataPoint
-	Dim _plotGroups() As PlotGroup
+	Dim _plotGroups() As ModelTypes2.ChipResult
 	Dim _outputRowId As Integer
 	Dim _metaFileCount As Integer
 	Dim _plotSpecs() As ReportTypes.CellRecord

@@ -6,31 +6,6 @@ Namespace Reporting
 Partial Module ReportModel
 
     ''' <summary>
-    ''' Settings of a meta-analysis plot report: the factors, group layout and formats.
-    ''' </summary>
-    <Serializable()> Public Structure AnalysisInput
-        Dim Channels As Integer
-        Dim Factors() As Factors.FactorType
-        Dim Format As String
-        Dim Group As Integer
-        Dim Index As Integer
-        Dim Labels() As String
-        Dim Mode As Integer
-        Dim Names() As String
-        Dim Note As String
-        Dim Order As Integer
-        Dim Path As String
-        Dim Precision As Integer
-        Dim Retries As Integer
-        Dim Rows As Integer
-        Dim Sizes() As Integer
-        Dim Start As Integer
-        Dim Tags() As String
-        Dim Title As String
-        Dim Width As Integer
-    End Structure
-
-    ''' <summary>
     ''' Which residual column a Deming plot series shows; 0 is none.
     ''' </summary>
     Public Enum ColumnKind
@@ -98,38 +73,6 @@ Partial Module ReportModel
     End Structure
 
     ''' <summary>
-    ''' An estimate with its standard error and limits.
-    ''' </summary>
-    <Serializable()> Public Structure FitLimits
-        Dim Lower As Double
-        Dim SE As Double
-        Dim Upper As Double
-        Dim Value As Double
-    End Structure
-
-    ''' <summary>
-    ''' One term of a two-term fit.
-    ''' </summary>
-    <Serializable()> Public Structure FitTerm
-        Dim Estimate As Double
-        Dim Id As Integer
-        Dim StdError As Double
-    End Structure
-
-    ''' <summary>
-    ''' A two-term fit of a plot group.
-    ''' </summary>
-    <Serializable()> Public Structure FitResult
-        Dim Combined As Double
-        Dim Estimate As Double
-        Dim FirstTerm As FitTerm
-        Dim SecondTerm As FitTerm
-        Dim StdError As Double
-        Dim TransX As FitLimits
-        Dim TransY As FitLimits
-    End Structure
-
-    ''' <summary>
     ''' State of an optimal design search: the model, the candidate set and the blocks.
     ''' </summary>
     <Serializable()> Public Structure ModelState
@@ -192,43 +135,6 @@ Partial Module ReportModel
         Four = 4
         Five = 5
     End Enum
-
-    ''' <summary>
-    ''' One group of a meta-analysis or microarray plot: its limits, fit and spot values.
-    ''' </summary>
-    <Serializable()> Public Structure PlotGroup
-        Dim Calibration As CalibrationFit
-        Dim Code As Integer
-        Dim Controls() As SpotValues
-        Dim Deviation As Double
-        Dim Fit As FitResult
-        Dim LowerLimits() As FitLimits
-        Dim Negatives() As SpotValues
-        Dim Probe As String
-        Dim Quality As Integer
-        Dim Sequence As String
-        Dim Spots() As SpotValues
-        Dim Status As Integer
-        Dim UpperLimits() As FitLimits
-        Dim Values() As Double
-    End Structure
-
-    ''' <summary>
-    ''' Size and correlation of a calibration.
-    ''' </summary>
-    <Serializable()> Public Structure CalibrationFit
-        Dim Nobs As Double
-        Dim R As Double
-    End Structure
-
-    ''' <summary>
-    ''' Intensity, background and noise of one spot.
-    ''' </summary>
-    <Serializable()> Public Structure SpotValues
-        Dim Background As Double
-        Dim Intensity As Double
-        Dim Noise As Double
-    End Structure
 
     ''' <summary>
     ''' How much a proportion interval report prints.

@@ -63,4 +63,51 @@ Public Class SurvivalTests
         ReportRun.AssertShows(report, 0.301669, 0.000001)
     End Sub
 
+    ''' <summary>
+    ''' Meta-analysis of means (180) of three studies (n, mean, SD of treatment and control): the
+    ''' differences 1, 1 and 1.5 with pooled-variance SEs 1.112430, 0.790569 and 0.930949; the
+    ''' fixed-effect (inverse-variance) pool 1.161969, SE 0.529856, limits 0.123472 and 2.200467.
+    ''' </summary>
+    <Fact>
+    Public Sub MetaAnalysisOfMeans()
+        Dim rows()() As String = {({"10", "5", "2", "12", "4", "3"}), ({"20", "6", "2.5", "20", "5", "2.5"}), ({"15", "7", "3", "15", "5.5", "2"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_180_MetaMeans_1, 180,
+            Sub(p)
+                For column As Integer = 1 To 6
+                    p.Textbox1(column).Text = CStr(column)
+                Next
+                p.Combobox1(30).Text = "6"
+                p.Combobox1(31).Text = "6"
+            End Sub)
+        ReportRun.AssertShows(report, 1.11243, 0.000001)
+        ReportRun.AssertShows(report, 0.930949, 0.000001)
+        ReportRun.AssertShows(report, 1.161969, 0.000001)
+        ReportRun.AssertShows(report, 0.529856, 0.000001)
+        ReportRun.AssertShows(report, 0.123472, 0.000001)
+        ReportRun.AssertShows(report, 2.200467, 0.000001)
+    End Sub
+
+    ''' <summary>
+    ''' Meta-analysis of hazard ratios (181): log hazard ratios 0.2 (SE 0.1) and 0.5 (SE 0.2)
+    ''' pool with weights 100 and 25 to 0.26, SE 0.089443, limits 0.084695 and 0.435305; the
+    ''' heterogeneity Q = 4 + 6.25 - 8.45 = 1.8.
+    ''' </summary>
+    <Fact>
+    Public Sub MetaAnalysisOfHazardRatios()
+        Dim rows()() As String = {({"0.2", "0.1"}), ({"0.5", "0.2"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_181_MetaHazRat_1, 181,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(2).Text = "2"
+                p.Combobox1(30).Text = "6"
+                p.Combobox1(31).Text = "6"
+                p.Combobox1(32).Text = "4"
+            End Sub)
+        ReportRun.AssertShows(report, 0.26, 0.000001)
+        ReportRun.AssertShows(report, 0.089443, 0.000001)
+        ReportRun.AssertShows(report, 0.084695, 0.000001)
+        ReportRun.AssertShows(report, 0.435305, 0.000001)
+        ReportRun.AssertShows(report, 1.8, 0.0001)
+    End Sub
+
 End Class
