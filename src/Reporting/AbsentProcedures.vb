@@ -404,13 +404,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 151.</summary>
-    Friend NotInheritable Class ReportWriter2
-        Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportWriter2) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 154.</summary>
     Friend NotInheritable Class ReportBuilder18
         Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

@@ -169,42 +169,50 @@ L2:
 
     ''' <summary>
     ''' The survival, cumulative hazard and hazard rate plots (plot cells survivalCell,
-    ''' hazardCell and rateCell, each drawn when the check box before it is on: 64, 65, 21),
-    ''' all groups in one plot (check box 24) and each group alone (25).
+    ''' hazardCell and rateCell), each drawn when its check box is on (64, 65, 21).
     ''' </summary>
     Private Sub DrawPlots(ByRef km As ChartTypes.KMType, ByRef rows() As ChartTypes.KMRowType, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm, ByVal survivalCell As Integer, ByVal hazardCell As Integer, ByVal rateCell As Integer)
-        Dim subst As ScatterPlots.LabelSubstitutesType
         Dim kinds() As PlotWriter.ChartState = {PlotWriter.ChartState.Survival, PlotWriter.ChartState.Hazard, PlotWriter.ChartState.HazardRatio}
         Dim plotCells() As Integer = {survivalCell, hazardCell, rateCell}
         Dim switches() As Integer = {64, 65, 21}
-        subst.X = ColumnWriter.FormatFactor(km.Vars(1), _nameOption, 0)
-        subst.G = km.GroupName
         For p As Integer = 0 To 2
             If CInt(cells(switches(p)).Values(0)) = 0 Then Continue For
-            Dim all(1) As ScatterPlots.LinePlotLineDataType
-            Dim apart(km.NumGroups) As ScatterPlots.LinePlotLineDataType
-            all(1).NumGroups = km.NumGroups
-            ReDim all(1).Groups(km.NumGroups)
+            Dim groups(km.NumGroups) As ScatterPlots.LinePlotDataType
             For groupPos As Integer = 1 To km.NumGroups
-                Dim g As Integer = km.GOrder(groupPos)
                 If p = 2 Then
-                    ReportWriter3.BuildHazardPlotData(g, km, rows, all(1).Groups(groupPos))
+                    ReportWriter3.BuildHazardPlotData(km.GOrder(groupPos), km, rows, groups(groupPos))
                 Else
-                    ReportWriter3.BuildSurvivalPlotData(kinds(p), g, km, rows, all(1).Groups(groupPos))
+                    ReportWriter3.BuildSurvivalPlotData(kinds(p), km.GOrder(groupPos), km, rows, groups(groupPos))
                 End If
-                apart(groupPos).NumGroups = 1
-                ReDim apart(groupPos).Groups(1)
-                apart(groupPos).Groups(1) = all(1).Groups(groupPos)
             Next
-            subst.T = PlotTitles(p)
-            subst.Y = PlotTitles(p)
-            If CInt(cells(24).Values(0)) <> 0 Then
-                PlotWriter.DrawLinePlot(kinds(p), km.N, all, subst, plotCells(p), plotCells(p) + 1, _plotCount, _plotNames, cells, panel)
-            End If
-            If CInt(cells(25).Values(0)) <> 0 And km.NumGroups > 1 Then
-                PlotWriter.DrawLinePlot(kinds(p), km.N, apart, subst, plotCells(p), plotCells(p) + 1, _plotCount, _plotNames, cells, panel)
-            End If
+            DrawGroupLines(kinds(p), PlotTitles(p), groups, plotCells(p), km, cells, panel, _plotCount, _plotNames)
         Next
+    End Sub
+
+    ''' <summary>
+    ''' Draws the groups' lines of one plot (its settings in plotCell, its edit switch in the
+    ''' next cell): all groups in one plot (check box 24) and each group alone (25).
+    ''' </summary>
+    Friend Shared Sub DrawGroupLines(ByVal kind As PlotWriter.ChartState, ByVal title As String, ByRef groups() As ScatterPlots.LinePlotDataType, ByVal plotCell As Integer, ByRef km As ChartTypes.KMType, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm, ByRef plotCount As Integer, ByRef plotNames() As String)
+        Dim subst As ScatterPlots.LabelSubstitutesType
+        Dim all(1) As ScatterPlots.LinePlotLineDataType
+        Dim apart(km.NumGroups) As ScatterPlots.LinePlotLineDataType
+        all(1).NumGroups = km.NumGroups
+        all(1).Groups = groups
+        For g As Integer = 1 To km.NumGroups
+            apart(g).NumGroups = 1
+            apart(g).Groups = {groups(0), groups(g)}
+        Next
+        subst.T = title
+        subst.Y = title
+        subst.X = ColumnWriter.FormatFactor(km.Vars(1), CInt(cells(16).Values(0)), 0)
+        subst.G = km.GroupName
+        If CInt(cells(24).Values(0)) <> 0 Then
+            PlotWriter.DrawLinePlot(kind, km.N, all, subst, plotCell, plotCell + 1, plotCount, plotNames, cells, panel)
+        End If
+        If CInt(cells(25).Values(0)) <> 0 And km.NumGroups > 1 Then
+            PlotWriter.DrawLinePlot(kind, km.N, apart, subst, plotCell, plotCell + 1, plotCount, plotNames, cells, panel)
+        End If
     End Sub
 
 End Class

@@ -74,29 +74,13 @@ L2:
         MsgBox(message, MsgBoxStyle.OkOnly)
     End Sub
 
-    ''' <summary>The curves of the groups (plot cell 45), in one plot (check box 24) and each alone (25).</summary>
+    ''' <summary>The curves of the groups (plot cell 45).</summary>
     Private Sub DrawCurves(ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-        Dim subst As ScatterPlots.LabelSubstitutesType
-        Dim all(1) As ScatterPlots.LinePlotLineDataType
-        Dim apart(_km.NumGroups) As ScatterPlots.LinePlotLineDataType
-        all(1).NumGroups = _km.NumGroups
-        ReDim all(1).Groups(_km.NumGroups)
+        Dim groups(_km.NumGroups) As ScatterPlots.LinePlotDataType
         For groupPos As Integer = 1 To _km.NumGroups
-            SurvivalAnalysis.BuildGroupPlotData(_km.GOrder(groupPos), _km, _rows, all(1).Groups(groupPos))
-            apart(groupPos).NumGroups = 1
-            ReDim apart(groupPos).Groups(1)
-            apart(groupPos).Groups(1) = all(1).Groups(groupPos)
+            SurvivalAnalysis.BuildGroupPlotData(_km.GOrder(groupPos), _km, _rows, groups(groupPos))
         Next
-        subst.T = "Distribution"
-        subst.Y = subst.T
-        subst.X = ColumnWriter.FormatFactor(_km.Vars(1), CInt(cells(16).Values(0)), 0)
-        subst.G = _km.GroupName
-        If CInt(cells(24).Values(0)) <> 0 Then
-            PlotWriter.DrawLinePlot(PlotWriter.ChartState.Survival, _km.N, all, subst, 45, 46, _plotCount, _plotNames, cells, panel)
-        End If
-        If CInt(cells(25).Values(0)) <> 0 And _km.NumGroups > 1 Then
-            PlotWriter.DrawLinePlot(PlotWriter.ChartState.Survival, _km.N, apart, subst, 45, 46, _plotCount, _plotNames, cells, panel)
-        End If
+        SurvivalReportBuilder.DrawGroupLines(PlotWriter.ChartState.Survival, "Distribution", groups, 45, _km, cells, panel, _plotCount, _plotNames)
     End Sub
 
 End Class

@@ -110,4 +110,28 @@ Public Class SurvivalTests
         ReportRun.AssertShows(report, 1.8, 0.0001)
     End Sub
 
+    ''' <summary>
+    ''' Life table (151) of ten times, time C1, status C2 (1 failed), over intervals starting at
+    ''' 0, 2, 4 and 6: 10, 8, 5 and 2 entering, 2, 2, 1 dying, 0, 1, 2 withdrawn; effective at risk
+    ''' 10, 7.5, 4; survival at the starts 1, 0.8, 0.586667, 0.44 with Greenwood SE 0.159034 and
+    ''' 0.174241 at the last two; the hazard rate of the second interval 2q / (h (1 + p)) =
+    ''' 0.153846.
+    ''' </summary>
+    <Fact>
+    Public Sub LifeTableOverIntervals()
+        Dim rows()() As String = {({"1", "1"}), ({"1", "1"}), ({"3", "0"}), ({"3", "1"}), ({"5", "1"}), ({"5", "0"}), ({"7", "1"}), ({"8", "0"}), ({"2", "1"}), ({"4", "0"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_151_LifeTable, 151,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(3).Text = "2"
+                p.Combobox1(11).Text = "0 2 4 6"
+                p.Combobox1(35).Text = "6"
+            End Sub)
+        ReportRun.AssertShows(report, 0.586667, 0.000001)
+        ReportRun.AssertShows(report, 0.159034, 0.000001)
+        ReportRun.AssertShows(report, 0.44, 0.000001)
+        ReportRun.AssertShows(report, 0.174241, 0.000001)
+        ReportRun.AssertShows(report, 0.153846, 0.000001)
+    End Sub
+
 End Class
