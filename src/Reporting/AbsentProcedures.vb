@@ -586,20 +586,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 375.</summary>
-    Friend NotInheritable Class PowerCalculator
-        Friend Sub Calculate(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (PowerCalculator) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 376.</summary>
-    Friend NotInheritable Class InflatedPoissonReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (InflatedPoissonReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedures 387, 388.</summary>
     Friend NotInheritable Class CoincidenceReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

@@ -521,7 +521,7 @@ Partial Module CrossProducts
     End Function
 
     ''' <summary>A section's title in bold and its column headings, on the procedures' standard rulers.</summary>
-    Private Sub StartTable(ByVal title As String, ByVal headings() As String, ByRef header As ReportTypes.HeType, ByRef rulers() As ReportTypes.RulerType)
+    Friend Sub StartTable(ByVal title As String, ByVal headings() As String, ByRef header As ReportTypes.HeType, ByRef rulers() As ReportTypes.RulerType)
         header.TitleRuler = rulers(4)
         header.FirstSectionTitle = 1
         ReportPrinter.WriteTitleBlock(header)
@@ -534,7 +534,7 @@ Partial Module CrossProducts
     End Sub
 
     ''' <summary>One line of a table, its cells at the ruler's tab stops.</summary>
-    Private Sub WriteCells(ByVal header As ReportTypes.HeType, ByVal ParamArray cells() As String)
+    Friend Sub WriteCells(ByVal header As ReportTypes.HeType, ByVal ParamArray cells() As String)
         Dim values(cells.Length) As Object, formats(cells.Length) As Integer
         For i As Integer = 1 To cells.Length
             values(i) = cells(i - 1)

@@ -134,4 +134,36 @@ Public Class SurvivalTests
         ReportRun.AssertShows(report, 0.153846, 0.000001)
     End Sub
 
+    ''' <summary>
+    ''' Acceptance sampling plan (375) for AQL 0.01, RQL 0.05, risks 0.05 and 0.10, binomial: no
+    ''' c below 3 holds both risks; with c = 3 the smallest n with P(X &lt;= 3 | 0.05) &lt;= 0.10
+    ''' is 132 (0.099228), and P(X &lt;= 3 | 0.01) = 0.955747.
+    ''' </summary>
+    <Fact>
+    Public Sub AcceptanceSamplingPlan()
+        Dim report = MultivariateTests.RunFromNavigator({}, Function(n) n.P_375_AccSamp1a, 375, Sub(p) Exit Sub)
+        ReportRun.AssertShows(report, 132, 0)
+        ReportRun.AssertShows(report, 3, 0)
+        ReportRun.AssertShows(report, 0.955747, 0.000001)
+        ReportRun.AssertShows(report, 0.099228, 0.000001)
+    End Sub
+
+    ''' <summary>
+    ''' Operating characteristic (376) of n = 50, c = 1 from lots of 1000: at p = 0.02 (20
+    ''' defectives in the lot) the hypergeometric acceptance is [C(980, 50) + 20 C(980, 49)] /
+    ''' C(1000, 50) = 0.736043, the outgoing quality 0.02 Pa 950 / 1000 = 0.013985 and the total
+    ''' inspection 50 + (1 - Pa) 950 = 300.76.
+    ''' </summary>
+    <Fact>
+    Public Sub OperatingCharacteristicCurve()
+        Dim report = MultivariateTests.RunFromNavigator({}, Function(n) n.P_376_AccptSamOCC1a, 376,
+            Sub(p)
+                p.Combobox1(3).Text = "1000"
+                p.Combobox1(4).Text = "0.01 0.02 0.05"
+            End Sub)
+        ReportRun.AssertShows(report, 0.736043, 0.000001)
+        ReportRun.AssertShows(report, 0.013985, 0.000001)
+        ReportRun.AssertShows(report, 300.76, 0.000001)
+    End Sub
+
 End Class
