@@ -467,13 +467,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 187.</summary>
-    Friend NotInheritable Class XbarReportWriter
-        Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (XbarReportWriter) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 202.</summary>
     Friend NotInheritable Class DistanceReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

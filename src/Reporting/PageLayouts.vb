@@ -14,7 +14,22 @@ Namespace Reporting
                 Case 186
                     Throw New NotImplementedException("layout 186 (PageLayouts) is not in this build")
                 Case 187
-                    Throw New NotImplementedException("layout 187 (PageLayouts) is not in this build")
+                    ' Levey-Jennings chart: the cells XbarReportWriter reads.
+                    text = "Variables"
+                    count = 14
+                    ReDim lines(count)
+                    With calculator
+                        .Push(160, 200)
+                        lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Control variable", "", 0)
+                        lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Run label variable", "", 0)
+                        lines(3) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Target mean", "", 0, 0, 110)
+                        lines(4) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Target SD", "", 0, 0, 110)
+                        .Push(110, 110)
+                        lines(10) = .BuildCheckBox("Summary", 1, 0)
+                        lines(11) = .BuildCheckBox("Runs", 1, 0)
+                        lines(12) = .BuildCheckBox("Chart", 1, 0)
+                        lines(13) = .QualityControlPlotCommand(DensityPlotTypes.PlotLineStyles.Individuals, 14, lines)
+                    End With
             End Select
         End Sub
     End Module

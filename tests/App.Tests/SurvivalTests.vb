@@ -166,4 +166,24 @@ Public Class SurvivalTests
         ReportRun.AssertShows(report, 300.76, 0.000001)
     End Sub
 
+    ''' <summary>
+    ''' Levey-Jennings chart (187) of nine runs against target mean 10 and SD 1: run 5 (13.5, z
+    ''' 3.5) lies beyond 3 SD (rule 1); runs 7, 8 and 9 each close a window of three runs with two
+    ''' beyond 2 SD (rule 2: 13.5 and 12.1, then 12.1 and 12.2 twice).
+    ''' </summary>
+    <Fact>
+    Public Sub LeveyJenningsChart()
+        Dim rows()() As String = {({"10"}), ({"11"}), ({"9"}), ({"10"}), ({"13.5"}), ({"10"}), ({"12.1"}), ({"12.2"}), ({"10"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_187_LevJenChart_2, 187,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Combobox1(3).Text = "10"
+                p.Combobox1(4).Text = "1"
+            End Sub)
+        ReportRun.AssertShows(report, 3.5, 0.000001)
+        ReportRun.AssertShows(report, 2.2, 0.000001)
+        Assert.Matches("rule 1\['\d+'\]1\b", report)
+        Assert.Matches("rule 2\['\d+'\]3\b", report)
+    End Sub
+
 End Class
