@@ -355,13 +355,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 106.</summary>
-    Friend NotInheritable Class LowerLimitReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (LowerLimitReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 107.</summary>
     Friend NotInheritable Class VarianceReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

@@ -186,4 +186,27 @@ Public Class SurvivalTests
         Assert.Matches("rule 2\['\d+'\]3\b", report)
     End Sub
 
+    ''' <summary>
+    ''' Area under the curve (106), response C1 against time C2 for subjects C3, rows out of time
+    ''' order: subject A (0, 0), (1, 4), (3, 6), (4, 2) gives 2 + 10 + 4 = 16 by trapezoids,
+    ''' subject B (0, 1), (2, 3), (4, 1) gives 4 + 4 = 8.
+    ''' </summary>
+    <Fact>
+    Public Sub AreaUnderTheCurve()
+        Dim rows()() As String = {({"6", "3", "A"}), ({"0", "0", "A"}), ({"1", "0", "B"}), ({"4", "1", "A"}), ({"3", "2", "B"}), ({"2", "4", "A"}), ({"1", "4", "B"})}
+        ' Its menu item is on the procedure windows' menu: the correlation window's, opened first.
+        Dim report = MultivariateTests.RunFromNavigator(rows,
+            Function(n)
+                n.P_056_CorrMat_1.PerformClick()
+                Return ReportSettings.PanelForms(56).P_106_AUC_1
+            End Function, 106,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(2).Text = "2"
+                p.Textbox1(3).Text = "3"
+            End Sub)
+        Assert.Matches("A\['\d+'\]4\['\d+'\]0\['\d+'\]4\['\d+'\]6\['\d+'\]16\b", report)
+        Assert.Matches("B\['\d+'\]3\['\d+'\]0\['\d+'\]4\['\d+'\]3\['\d+'\]8\b", report)
+    End Sub
+
 End Class
