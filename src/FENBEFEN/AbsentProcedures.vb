@@ -151,13 +151,6 @@ Namespace FENBEFEN
         End Sub
     End Class
 
-    ''' <summary>Procedure 306: the class is here, its entry is not.</summary>
-    Partial Class MichaelisMenten
-        Friend Sub BuildPlots(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (MichaelisMenten) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 398: the class is here, its entry is not.</summary>
     Partial Class CircularCorr
         Friend Sub GenerateRoseReport(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)

@@ -18,7 +18,33 @@ Namespace Reporting
                 Case 305
                     Throw New NotImplementedException("layout 305 (MetaRecordParser) is not in this build")
                 Case 306
-                    Throw New NotImplementedException("layout 306 (MetaRecordParser) is not in this build")
+                    ' Michaelis-Menten fit: the variables, value list, fit controls and the two
+                    ' constants' bounds that MichaelisMenten.ReadFitParameters reads.
+                    text = "Variables"
+                    count = 158
+                    ReDim lines(count)
+                    With calculator
+                        .Push(160, 200)
+                        lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Rate variable (Y)", "", 0)
+                        lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Concentration variable (X)", "", 0)
+                        lines(91) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Frequency variable", "", 0)
+                        lines(92) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group variable", "", 0)
+                        lines(61) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Predict at X values", "", 0, 0, 240)
+                        lines(20) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Alpha", "0.05", 0, 0, 110)
+                        lines(15) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Maximum iterations", "100", 0, 0, 110)
+                        lines(11) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Lambda", "0.04", 0, 0, 110)
+                        lines(12) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Lambda increase", "10", 0, 0, 110)
+                        lines(13) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Lambda decrease", "0.1", 0, 0, 110)
+                        lines(14) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Nash phi", "0", 0, 0, 110)
+                        lines(112) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Vmax name", "Vmax", 0, 0, 110)
+                        lines(114) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Km name", "Km", 0, 0, 110)
+                        .Push(110, 110)
+                        lines(7) = .BuildCheckBox("Run summary", 1, 0)
+                        lines(5) = .BuildCheckBox("Estimates", 1, 0)
+                        lines(10) = .BuildCheckBox("Analysis of variance", 1, 0)
+                        lines(24) = .BuildCheckBox("Residuals", 0, 0)
+                        lines(25) = .BuildCheckBox("Function plot", 1, 0)
+                    End With
                 Case 307
                     Throw New NotImplementedException("layout 307 (MetaRecordParser) is not in this build")
                 Case 308
