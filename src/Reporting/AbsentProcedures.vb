@@ -453,13 +453,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 186.</summary>
-    Friend NotInheritable Class ReportBuilder2
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder2) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 202.</summary>
     Friend NotInheritable Class DistanceReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

@@ -12,7 +12,21 @@ Namespace Reporting
                 Case 184
                     Throw New NotImplementedException("layout 184 (PageLayouts) is not in this build")
                 Case 186
-                    Throw New NotImplementedException("layout 186 (PageLayouts) is not in this build")
+                    ' Tolerance intervals: the cells ReportBuilder2 reads.
+                    text = "Variables"
+                    count = 8
+                    ReDim lines(count)
+                    With calculator
+                        .Push(160, 200)
+                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400)
+                        lines(3) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Proportion covered", "0.9", 0, 0, 110)
+                        lines(4) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Confidence", "0.95", 0, 0, 110)
+                        lines(8) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Decimals", "4", 0, 0, 110)
+                        .Push(110, 110)
+                        lines(5) = .BuildCheckBox("Normal, two-sided", 1, 0)
+                        lines(6) = .BuildCheckBox("Normal, one-sided", 1, 0)
+                        lines(7) = .BuildCheckBox("Distribution-free", 1, 0)
+                    End With
                 Case 187
                     ' Levey-Jennings chart: the cells XbarReportWriter reads.
                     text = "Variables"

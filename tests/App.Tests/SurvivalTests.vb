@@ -209,4 +209,24 @@ Public Class SurvivalTests
         Assert.Matches("B\['\d+'\]3\['\d+'\]0\['\d+'\]4\['\d+'\]3\['\d+'\]8\b", report)
     End Sub
 
+    ''' <summary>
+    ''' Tolerance intervals (186) for 90% of the population with 95% confidence from ten values
+    ''' (mean 14.15, SD 1.754518): Howe's two-sided k = 1.644854 sqrt(9 (1.1) / 3.325113) =
+    ''' 2.838191, interval 9.170342 to 19.129658; distribution-free, the extremes 11.8 and 17.1
+    ''' cover 90% with confidence P(Binomial(10, 0.9) &lt;= 8) = 0.263901.
+    ''' </summary>
+    <Fact>
+    Public Sub ToleranceIntervals()
+        Dim rows()() As String = {({"12.1"}), ({"14.3"}), ({"11.8"}), ({"15.2"}), ({"13.7"}), ({"16.4"}), ({"12.9"}), ({"14.8"}), ({"17.1"}), ({"13.2"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_186_TolInt1d, 186,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Combobox1(8).Text = "6"
+            End Sub)
+        ReportRun.AssertShows(report, 2.838191, 0.000001)
+        ReportRun.AssertShows(report, 9.170342, 0.000001)
+        ReportRun.AssertShows(report, 19.129658, 0.000001)
+        ReportRun.AssertShows(report, 0.263901, 0.000001)
+    End Sub
+
 End Class
