@@ -39,20 +39,6 @@ Namespace FENBEFEN
         End Sub
     End Class
 
-    ''' <summary>Procedure 319.</summary>
-    Friend NotInheritable Class StemLeafClass
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (StemLeafClass) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 320.</summary>
-    Friend NotInheritable Class StemLeafBBClass
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (StemLeafBBClass) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 331.</summary>
     Friend NotInheritable Class NormalityTestsType
         Friend Sub RunNormalityTests(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)

@@ -6,7 +6,20 @@ Namespace Reporting
         Public Sub Parse(ByRef recordType As Integer, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
             Select Case recordType
                 Case 320
-                    Throw New NotImplementedException("layout 320 (StyleRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 8
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Left variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Right variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Line width", "80", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(4) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Fence multiplier", "1.5", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(5) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Stems (0 chosen)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(6) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Leaf step (0 chosen, 1-4: 1 2 5 10)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(7) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Stem style (0-3)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(8) = .BuildCheckBox("Reverse order", 0, 0, 0, "", 0, 0)
+                    End With
                 Case 321
                     Throw New NotImplementedException("layout 321 (StyleRecordParser) is not in this build")
                 Case 322

@@ -1,0 +1,130 @@
+Namespace Reporting
+''' <summary>
+''' The steps that the procedures written after their siblings (tests of means, proportions and
+''' agreement, descriptive and frequency tables) take around their own computation, as the
+''' siblings' entries take them: the report started, a numeric column read into a sample, a
+''' title block, the report closed with the panel's settings page.
+''' </summary>
+Module ProcedureSteps
+
+    ''' <summary>Wait cursor, the run note, the cleared report and the standard rulers (1 title, 2 on tables).</summary>
+    Sub BeginReport(ByVal panel As FENBEFEN.PanelFrm, ByRef he As ReportTypes.HeType, ByRef rulers() As ReportTypes.RulerType)
+        Cursor.Current = Cursors.WaitCursor
+        ReportSettings.RulerCounter = 0
+        ReportPrinter.InitializeRuler(he.TitleRuler)
+        ReportPrinter.SetStandardRulers(rulers, 12)
+        NoteWriter.AppendText(panel.RichTextBox_Notes, ReportSettings.MessageTexts(65))
+        ReportPrinter.ResetDocument(he)
+        ReportSettings.PageLayout.OutputWidth = 7
+    End Sub
+
+    ''' <summary>The panel's settings page, the report shown, the cursor back.</summary>
+    Sub EndReport(ByVal panel As FENBEFEN.PanelFrm, ByRef he As ReportTypes.HeType)
+        panel.WriteProcSettingsReport(1, he)
+        ReportPrinter.RefreshPageDisplay(True)
+        Cursor.Current = Cursors.Default
+    End Sub
+
+    ''' <summary>A page break before every report but the first.</summary>
+    Sub NextPage(ByVal index As Integer, ByRef he As ReportTypes.HeType)
+        If index > 1 Then
+            ReportSettings.PageLayout.PageBreakFlag = -1
+            ReportPrinter.InsertPageBreakIfNeeded(he)
+            ReportSettings.PageLayout.CurrentPage = 0
+        End If
+    End Sub
+
+    ''' <summary>The title block: the title and up to two lines naming what the table is of.</summary>
+    Sub WriteTitle(ByVal title As String, ByVal line1 As String, ByVal line2 As String, ByRef he As ReportTypes.HeType, ByRef rulers() As ReportTypes.RulerType)
+        he.Ptt.Title = title
+        he.Ptt.Line1a = line1
+        he.Ptt.Line1b = line2
+        he.FirstSectionTitle = 1
+        he.TitleRuler = rulers(1)
+        ReportPrinter.WriteTitleBlock(he)
+        ReportPrinter.ApplyTabStops(rulers(2), he)
+    End Sub
+
+    ''' <summary>A table's heading row, in the bold underlined style of the siblings' headings.</summary>
+    Sub WriteHeading(ByVal cells() As Object, ByRef he As ReportTypes.HeType)
+        ReportPrinter.ApplyFormatting(he, 1, 1)
+        WriteCells(cells, he)
+        ReportPrinter.ApplyFormatting(he, 0, 0)
+    End Sub
+
+    ''' <summary>One row of up to nine cells (StemLeafPlot.WriteFormattedArguments).</summary>
+    Sub WriteCells(ByVal cells() As Object, ByRef he As ReportTypes.HeType)
+        Dim args(cells.Length) As Object
+        Array.Copy(cells, 0, args, 1, cells.Length)
+        StemLeafPlot.WriteFormattedArguments(cells.Length, args, he)
+    End Sub
+
+    ''' <summary>
+    ''' The numeric values of column varNo in the rows the filter allows, missing cells left out,
+    ''' into values(1..n); rows(k) is the data row of values(k). Returns n.
+    ''' </summary>
+    Function ReadSample(ByVal varNo As Integer, ByRef values() As Double, Optional ByRef rows() As Integer = Nothing) As Integer
+        Dim count As Integer = CellWriter.GetCount()
+        Dim cell As DataTypes.ValueType
+        cell.VarNo = varNo
+        cell.InternalType = FENBEFEN.Enums._InternalType.Numeric
+        ReDim values(count)
+        ReDim rows(count)
+        Dim n As Integer = 0
+        For row As Integer = 1 To count
+            If FilterEngine.IsRowAllowed(row) Then
+                cell.Row = row
+                Dim value As Object = CellWriter.GetValue(cell)
+                If Not cell.IsMissing AndAlso IsNumeric(value) Then
+                    n += 1
+                    values(n) = CDbl(value)
+                    rows(n) = row
+                End If
+            End If
+        Next
+        ReDim Preserve values(n)
+        ReDim Preserve rows(n)
+        Return n
+    End Function
+
+    ''' <summary>
+    ''' The rows the filter allows where both columns hold a number: x(1..n) from column varX and
+    ''' y(1..n) from column varY of the same rows. Returns n.
+    ''' </summary>
+    Function ReadPairs(ByVal varX As Integer, ByVal varY As Integer, ByRef x() As Double, ByRef y() As Double) As Integer
+        Dim count As Integer = CellWriter.GetCount()
+        Dim first, second As DataTypes.ValueType
+        first.VarNo = varX
+        second.VarNo = varY
+        first.InternalType = FENBEFEN.Enums._InternalType.Numeric
+        second.InternalType = FENBEFEN.Enums._InternalType.Numeric
+        ReDim x(count)
+        ReDim y(count)
+        Dim n As Integer = 0
+        For row As Integer = 1 To count
+            If FilterEngine.IsRowAllowed(row) Then
+                first.Row = row
+                second.Row = row
+                Dim a As Object = CellWriter.GetValue(first)
+                Dim b As Object = CellWriter.GetValue(second)
+                If Not first.IsMissing AndAlso Not second.IsMissing AndAlso IsNumeric(a) AndAlso IsNumeric(b) Then
+                    n += 1
+                    x(n) = CDbl(a)
+                    y(n) = CDbl(b)
+                End If
+            End If
+        Next
+        ReDim Preserve x(n)
+        ReDim Preserve y(n)
+        Return n
+    End Function
+
+    ''' <summary>The name of a variable as the panel's variable lists show it.</summary>
+    Function VariableName(ByVal varNo As Integer) As String
+        If ReportSettings.Columns Is Nothing OrElse varNo < 1 OrElse varNo > ReportSettings.Columns.GetUpperBound(0) Then CellWriter.RefreshNames()
+        If varNo < 1 OrElse varNo > ReportSettings.Columns.GetUpperBound(0) Then Return ""
+        Return ReportSettings.Columns(varNo)
+    End Function
+
+End Module
+End Namespace
