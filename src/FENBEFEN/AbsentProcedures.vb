@@ -18,13 +18,6 @@ Namespace FENBEFEN
         End Sub
     End Class
 
-    ''' <summary>Procedure 311.</summary>
-    Friend NotInheritable Class OutlierTests
-        Friend Sub AnalyzeOutliers(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (OutlierTests) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 312.</summary>
     Friend NotInheritable Class TTestPairedEq
         Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)

@@ -8,7 +8,17 @@ Namespace Reporting
                 Case 310
                     Throw New NotImplementedException("layout 310 (ScriptRecordParser) is not in this build")
                 Case 311
-                    Throw New NotImplementedException("layout 311 (ScriptRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 5
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(2) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Alternative (0 both, 1 lowest, 2 highest)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Steps", "3", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(4) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(5) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                    End With
                 Case 312
                     Throw New NotImplementedException("layout 312 (ScriptRecordParser) is not in this build")
                 Case 313
