@@ -16,7 +16,21 @@ Namespace Reporting
                 Case 15
                     Throw New NotImplementedException("layout 15 (ExtendedRecordParser) is not in this build")
                 Case 16
-                    Throw New NotImplementedException("layout 16 (ExtendedRecordParser) is not in this build")
+                    text = "Summaries"
+                    count = 9
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(1) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Mean 1", "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(2) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Std Dev 1", "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "N 1", "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(4) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Mean 2", "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(5) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Std Dev 2", "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(6) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "N 2", "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(7) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "H0 difference", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(8) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(9) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                    End With
                 Case 17
                     Throw New NotImplementedException("layout 17 (ExtendedRecordParser) is not in this build")
                 Case 18

@@ -73,7 +73,7 @@ Partial Module HypothesisTests
     End Sub
 
     ''' <summary>One group's row of the descriptive statistics: count, mean, deviation, error, limits.</summary>
-    Private Sub WriteGroupRow(ByVal name As String, ByRef group As Boundaries.MeanType, ByVal valueFormat As String, ByRef he As ReportTypes.HeType)
+    Sub WriteGroupRow(ByVal name As String, ByRef group As Boundaries.MeanType, ByVal valueFormat As String, ByRef he As ReportTypes.HeType)
         ReportPrinter.WriteRow(name, 0, group.N, 0, ValueFormatter.FormatValue(group.Mean, valueFormat), 0,
             ValueFormatter.FormatValue(group.StdDev, valueFormat), 0, ValueFormatter.FormatValue(group.SE, valueFormat), 0,
             ValueFormatter.FormatValue(group.LCL, valueFormat), 0, ValueFormatter.FormatValue(group.UCL, valueFormat), 0, he)

@@ -21,4 +21,29 @@ Public Class MeanProcedureTests
         ReportRun.AssertShows(report, 1.4302, 0.00005)
     End Sub
 
+    ''' <summary>
+    ''' Means 10 and 8, SDs 2 and 3, counts 10 and 12: pooled variance (36 + 99) / 20 = 6.75, SE
+    ''' 1.112430, t 1.797866 on 20 df, two-sided probability 0.087313, upper one-sided 0.043656 with
+    ''' lower limit 2 - t(0.95, 20) SE = 0.081372; Welch: SE 1.072381, t 1.865010 on 19.1905 df,
+    ''' probability 0.077546.
+    ''' </summary>
+    <Fact>
+    Public Sub TwoSampleTTestFromSummaries()
+        Dim report = MultivariateTests.RunFromNavigator({}, Function(n) n.P_016_TTest2MSD, 16,
+            Sub(p)
+                Dim entries() As String = {"10", "2", "10", "8", "3", "12"}
+                For k As Integer = 1 To 6
+                    p.Textbox1(k).Text = entries(k - 1)
+                Next
+                p.Textbox1(9).Text = "6"
+            End Sub)
+        ReportRun.AssertShows(report, 1.797866, 0.0000005)
+        ReportRun.AssertShows(report, 0.087313, 0.0000005)
+        ReportRun.AssertShows(report, 0.043656, 0.0000005)
+        ReportRun.AssertShows(report, 0.081372, 0.0000005)
+        ReportRun.AssertShows(report, 1.86501, 0.0000005)
+        ReportRun.AssertShows(report, 19.190546, 0.0000005)
+        ReportRun.AssertShows(report, 0.077546, 0.0000005)
+    End Sub
+
 End Class
