@@ -18,20 +18,6 @@ Namespace FENBEFEN
         End Sub
     End Class
 
-    ''' <summary>Procedure 312.</summary>
-    Friend NotInheritable Class TTestPairedEq
-        Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (TTestPairedEq) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 313.</summary>
-    Friend NotInheritable Class TTestPairedNI
-        Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (TTestPairedNI) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 331.</summary>
     Friend NotInheritable Class NormalityTestsType
         Friend Sub RunNormalityTests(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
@@ -78,34 +64,6 @@ Namespace FENBEFEN
     Friend NotInheritable Class DescTablesToDatabase
         Friend Sub BuildTables(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (DescTablesToDatabase) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 410.</summary>
-    Friend NotInheritable Class TTestPairedSup
-        Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (TTestPairedSup) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 411.</summary>
-    Friend NotInheritable Class TTest1NI
-        Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (TTest1NI) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 412.</summary>
-    Friend NotInheritable Class TTest1Sup
-        Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (TTest1Sup) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 413.</summary>
-    Friend NotInheritable Class TTest1Eq
-        Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (TTest1Eq) is not in this build")
         End Sub
     End Class
 

@@ -593,13 +593,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 317.</summary>
-    Friend NotInheritable Class RateReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (RateReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 333.</summary>
     Friend NotInheritable Class ProportionColumnReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

@@ -20,9 +20,33 @@ Namespace Reporting
                         lines(5) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                     End With
                 Case 312
-                    Throw New NotImplementedException("layout 312 (ScriptRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 152
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(123) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "First variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(124) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Second variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(69) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Lower bound", "-1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(71) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Upper bound", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(70) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(151) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(152) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Probability decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                    End With
                 Case 313
-                    Throw New NotImplementedException("layout 313 (ScriptRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 152
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(123) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "First variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(124) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Second variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(2) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Better (0 higher, 1 lower)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(69) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Margin", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(70) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(151) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(152) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Probability decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                    End With
                 Case 314
                     Throw New NotImplementedException("layout 314 (ScriptRecordParser) is not in this build")
                 Case 315
@@ -30,7 +54,22 @@ Namespace Reporting
                 Case 316
                     Throw New NotImplementedException("layout 316 (ScriptRecordParser) is not in this build")
                 Case 317
-                    Throw New NotImplementedException("layout 317 (ScriptRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 152
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(123) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "First variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(124) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Second variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(122) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Input (0 response and group, 1 two columns)", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(63) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Responses", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(126) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(69) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Lower bound", "-1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(71) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Upper bound", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(70) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(151) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(152) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Probability decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                    End With
                 Case 318
                     Throw New NotImplementedException("layout 318 (ScriptRecordParser) is not in this build")
                 Case 319

@@ -46,4 +46,95 @@ Public Class MeanProcedureTests
         ReportRun.AssertShows(report, 0.077546, 0.0000005)
     End Sub
 
+    Private Shared ReadOnly First() As String = {"5.1", "4.8", "5.6", "5.3", "4.9", "5.4"}
+    Private Shared ReadOnly Second() As String = {"4.9", "4.7", "5.2", "5.4", "4.6", "5.0"}
+
+    ''' <summary>Runs a t test with a margin on the two columns above, its cells set as given, six decimals shown.</summary>
+    Private Shared Function RunMarginTest(ByVal item As Func(Of FENBEFEN.PassForm, ToolStripMenuItem), ByVal id As Integer, ParamArray settings() As String) As String
+        Dim rows()() As String = Enumerable.Range(0, 6).Select(Function(k) New String() {First(k), Second(k)}).ToArray()
+        Return MultivariateTests.RunFromNavigator(rows, item, id,
+            Sub(p)
+                For k As Integer = 0 To settings.Length - 1 Step 2
+                    p.Textbox1(CInt(settings(k))).Text = settings(k + 1)
+                Next
+                p.Textbox1(151).Text = "6"
+                p.Textbox1(152).Text = "6"
+            End Sub)
+    End Function
+
+    ''' <summary>
+    ''' One sample, mean 5.183333, SE 0.124944 on 5 df, against 5 less the margin 0.3 (higher is
+    ''' better): t = 0.483333 / SE = 3.868386, upper probability 0.005890; lower limit at 95%
+    ''' 0.183333 - 2.015048 SE = -0.068436.
+    ''' </summary>
+    <Fact>
+    Public Sub OneSampleNonInferiority()
+        Dim report = RunMarginTest(Function(n) n.P_411_TTest1NI_2, 411, "63", "1", "149", "5", "69", "0.3")
+        ReportRun.AssertShows(report, 3.868386, 0.0000005)
+        ReportRun.AssertShows(report, 0.00589, 0.0000005)
+        ReportRun.AssertShows(report, -0.068436, 0.0000005)
+    End Sub
+
+    ''' <summary>
+    ''' Lower is better, against 5.5 less the margin 0.1: H0 diff at or above -0.1, t = -1.734104,
+    ''' lower probability 0.071715: not superior at 0.05.
+    ''' </summary>
+    <Fact>
+    Public Sub OneSampleSuperiorityWhereLowerIsBetter()
+        Dim report = RunMarginTest(Function(n) n.P_412_TTest1Sup_2, 412, "63", "1", "149", "5.5", "2", "1", "69", "0.1")
+        ReportRun.AssertShows(report, -1.734104, 0.0000005)
+        ReportRun.AssertShows(report, 0.071715, 0.0000005)
+        Assert.Contains(StringTable.GetString(1067885), report)
+    End Sub
+
+    ''' <summary>Against 5 within -0.5 and 0.5: t 5.469098 (p 0.001392) and -2.534460 (p 0.026123).</summary>
+    <Fact>
+    Public Sub OneSampleEquivalence()
+        Dim report = RunMarginTest(Function(n) n.P_413_TTest1Eq_2, 413, "63", "1", "149", "5", "69", "-0.5", "71", "0.5")
+        ReportRun.AssertShows(report, 5.469098, 0.0000005)
+        ReportRun.AssertShows(report, 0.001392, 0.0000005)
+        ReportRun.AssertShows(report, -2.53446, 0.0000005)
+        ReportRun.AssertShows(report, 0.026123, 0.0000005)
+    End Sub
+
+    ''' <summary>Paired differences: mean 0.216667, SE 0.079232; margin 0.2: t 5.258790, p 0.001651.</summary>
+    <Fact>
+    Public Sub PairedNonInferiority()
+        Dim report = RunMarginTest(Function(n) n.P_313_TTestPairedNI_2, 313, "123", "1", "124", "2", "69", "0.2")
+        ReportRun.AssertShows(report, 5.25879, 0.0000005)
+        ReportRun.AssertShows(report, 0.001651, 0.0000005)
+    End Sub
+
+    ''' <summary>Margin 0.05: t 2.103516, p 0.044677, superior at 0.05.</summary>
+    <Fact>
+    Public Sub PairedSuperiority()
+        Dim report = RunMarginTest(Function(n) n.P_410_TTestPairedSup_2, 410, "123", "1", "124", "2", "69", "0.05")
+        ReportRun.AssertShows(report, 2.103516, 0.0000005)
+        ReportRun.AssertShows(report, 0.044677, 0.0000005)
+        Assert.Contains(StringTable.GetString(796544), report)
+    End Sub
+
+    ''' <summary>Within -0.3 and 0.3: t 6.520899 (p 0.000634) and -1.051758 (p 0.170531).</summary>
+    <Fact>
+    Public Sub PairedEquivalence()
+        Dim report = RunMarginTest(Function(n) n.P_312_TTestPairedEq_2, 312, "123", "1", "124", "2", "69", "-0.3", "71", "0.3")
+        ReportRun.AssertShows(report, 6.520899, 0.0000005)
+        ReportRun.AssertShows(report, -1.051758, 0.0000005)
+        ReportRun.AssertShows(report, 0.170531, 0.0000005)
+    End Sub
+
+    ''' <summary>
+    ''' Two samples within -0.5 and 0.5: difference 0.216667, pooled SE 0.175278 on 10 df, t 4.088753
+    ''' (p 0.001092) and -1.616484 (p 0.068531); Welch df 9.997352 (p 0.068535).
+    ''' </summary>
+    <Fact>
+    Public Sub TwoSampleEquivalence()
+        Dim report = RunMarginTest(Function(n) n.P_317_TTestEQ2, 317, "123", "1", "124", "2", "69", "-0.5", "71", "0.5")
+        ReportRun.AssertShows(report, 4.088753, 0.0000005)
+        ReportRun.AssertShows(report, 0.001092, 0.0000005)
+        ReportRun.AssertShows(report, 0.068531, 0.0000005)
+        ReportRun.AssertShows(report, 9.997352, 0.0000005)
+        ReportRun.AssertShows(report, 0.068535, 0.0000005)
+    End Sub
+
 End Class
