@@ -18,13 +18,6 @@ Namespace FENBEFEN
         End Sub
     End Class
 
-    ''' <summary>Procedure 331.</summary>
-    Friend NotInheritable Class NormalityTestsType
-        Friend Sub RunNormalityTests(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (NormalityTestsType) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 366.</summary>
     Friend NotInheritable Class MinSpanTreeCode
         Friend Sub BuildMinSpanTree(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)

@@ -8,7 +8,15 @@ Namespace Reporting
                 Case 330
                     Throw New NotImplementedException("layout 330 (LayoutRecordParser) is not in this build")
                 Case 331
-                    Throw New NotImplementedException("layout 331 (LayoutRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 3
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(2) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                    End With
                 Case 333
                     Throw New NotImplementedException("layout 333 (LayoutRecordParser) is not in this build")
                 Case 334

@@ -137,4 +137,23 @@ Public Class MeanProcedureTests
         ReportRun.AssertShows(report, 0.068535, 0.0000005)
     End Sub
 
+    ''' <summary>
+    ''' Normality tests of 20 skewed values: sample skewness 1.453663 gives D'Agostino's Z 2.805707,
+    ''' probability 0.005021; Anderson-Darling A^2 1.072812 (1.119077 adjusted for n), probability
+    ''' exp(1.2937 - 5.709 A + 0.0186 A^2) = 0.006271.
+    ''' </summary>
+    <Fact>
+    Public Sub NormalityTestsOfASkewedSample()
+        Dim values() As String = {"2.1", "3.4", "1.9", "5.6", "4.4", "3.3", "2.8", "7.9", "3.1", "4.0", "2.5", "3.7", "6.2", "2.9", "3.6", "4.8", "3.0", "2.2", "9.5", "3.9"}
+        Dim rows()() As String = values.Select(Function(v) New String() {v}).ToArray()
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_331_NormalityTests, 331,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(3).Text = "6"
+            End Sub)
+        ReportRun.AssertShows(report, 2.805707, 0.0000005)
+        ReportRun.AssertShows(report, 0.005021, 0.0000005)
+        ReportRun.AssertShows(report, 0.006271, 0.0000005)
+    End Sub
+
 End Class
