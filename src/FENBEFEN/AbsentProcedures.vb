@@ -11,13 +11,6 @@ Namespace FENBEFEN
         End Sub
     End Class
 
-    ''' <summary>Procedure 303.</summary>
-    Friend NotInheritable Class PointBiserialCorr
-        Friend Sub Calculate(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (PointBiserialCorr) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 366.</summary>
     Friend NotInheritable Class MinSpanTreeCode
         Friend Sub BuildMinSpanTree(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)

@@ -229,13 +229,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 70.</summary>
-    Friend NotInheritable Class ReportBuilder16
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder16) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedures 74, 76, 79, 82, 88, 110, 111, 112, 113, 114, 115, 116, 117, 176, 391, 392.</summary>
     Friend NotInheritable Class AnovaReport
         Friend Sub RunAnalysis(ByVal formType As FENBEFEN.Enums._FormType, ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -380,13 +373,6 @@ Namespace Reporting
     Friend NotInheritable Class MosaicPlotData
         Friend Sub Generate(ByVal formType As FENBEFEN.Enums._FormType, ByVal formOption As ReportWriter4.FormOption, ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (MosaicPlotData) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 121.</summary>
-    Friend NotInheritable Class RegressionReport
-        Friend Sub Analyze(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (RegressionReport) is not in this build")
         End Sub
     End Class
 
@@ -576,13 +562,6 @@ Namespace Reporting
     Friend NotInheritable Class ReportGenerator
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (ReportGenerator) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 305.</summary>
-    Friend NotInheritable Class ItemAnalysisReport
-        Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ItemAnalysisReport) is not in this build")
         End Sub
     End Class
 

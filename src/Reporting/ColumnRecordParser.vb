@@ -10,7 +10,18 @@ Namespace Reporting
                 Case 63
                     Throw New NotImplementedException("layout 63 (ColumnRecordParser) is not in this build")
                 Case 70
-                    Throw New NotImplementedException("layout 70 (ColumnRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 6
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Count a (row 1, column 1)", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Count b (row 1, column 2)", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Count c (row 2, column 1)", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(4) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Count d (row 2, column 2)", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(5) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Confidence level", "95", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(6) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                    End With
             End Select
         End Sub
     End Module

@@ -12,11 +12,26 @@ Namespace Reporting
                 Case 302
                     Throw New NotImplementedException("layout 302 (MetaRecordParser) is not in this build")
                 Case 303
-                    Throw New NotImplementedException("layout 303 (MetaRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 3
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Dichotomous variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                    End With
                 Case 304
                     Throw New NotImplementedException("layout 304 (MetaRecordParser) is not in this build")
                 Case 305
-                    Throw New NotImplementedException("layout 305 (MetaRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 2
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(2) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                    End With
                 Case 306
                     Throw New NotImplementedException("layout 306 (MetaRecordParser) is not in this build")
                 Case 307

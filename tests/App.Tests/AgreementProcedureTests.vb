@@ -1,0 +1,88 @@
+Imports Reporting
+
+''' <summary>
+''' Correlation, agreement and stratified tests of proportions run from their menu items on typed
+''' data, against values worked by hand.
+''' </summary>
+Public Class AgreementProcedureTests
+
+    Private Shared Function Rows(ByVal columns()() As String) As String()()
+        Return Enumerable.Range(0, columns(0).Length).Select(Function(k) columns.Select(Function(c) c(k)).ToArray()).ToArray()
+    End Function
+
+    ''' <summary>
+    ''' 5.1 6.2 4.8 7.0 6.5 5.9 7.3 5.0 against groups 0 1 0 1 1 0 1 0: means 5.2 and 6.75, Pearson
+    ''' r 0.877866, t = r sqrt(6 / (1 - r^2)) = 4.490082, two-sided probability 0.004148.
+    ''' </summary>
+    <Fact>
+    Public Sub PointBiserialCorrelation()
+        Dim data = Rows({({"5.1", "6.2", "4.8", "7.0", "6.5", "5.9", "7.3", "5.0"}), ({"0", "1", "0", "1", "1", "0", "1", "0"})})
+        Dim report = MultivariateTests.RunFromNavigator(data, Function(n) n.P_303_PtBiserialCorr9, 303,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(2).Text = "2"
+                p.Textbox1(3).Text = "6"
+            End Sub)
+        ReportRun.AssertShows(report, 6.75, 0.0000005)
+        ReportRun.AssertShows(report, 0.877866, 0.0000005)
+        ReportRun.AssertShows(report, 4.490082, 0.0000005)
+        ReportRun.AssertShows(report, 0.004148, 0.0000005)
+    End Sub
+
+    ''' <summary>
+    ''' Lin's concordance of eight pairs: rc 0.942296 = r 0.963651 times Cb 0.977840; 95% limits
+    ''' tanh(atanh(rc) -/+ 1.96 SE) = 0.761947 and 0.987019.
+    ''' </summary>
+    <Fact>
+    Public Sub ConcordanceCorrelation()
+        Dim data = Rows({({"10.1", "11.3", "9.8", "12.5", "10.9", "11.7", "13.2", "9.5"}), ({"10.4", "11.0", "10.2", "12.9", "11.5", "11.4", "13.8", "9.9"})})
+        Dim report = MultivariateTests.RunFromNavigator(data, Function(n) n.P_121_LinsCCC, 121,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(2).Text = "2"
+                p.Textbox1(4).Text = "6"
+            End Sub)
+        ReportRun.AssertShows(report, 0.942296, 0.0000005)
+        ReportRun.AssertShows(report, 0.97784, 0.0000005)
+        ReportRun.AssertShows(report, 0.761947, 0.0000005)
+        ReportRun.AssertShows(report, 0.987019, 0.0000005)
+    End Sub
+
+    ''' <summary>
+    ''' Three items of eight subjects: column totals 6 5 2, row totals 2 1 3 1 2 1 3 0, N 13:
+    ''' Q = 2 (3 * 65 - 169) / (39 - 29) = 5.2 on 2 df, probability exp(-2.6) = 0.074274.
+    ''' </summary>
+    <Fact>
+    Public Sub CochransQ()
+        Dim data = Rows({({"1", "1", "1", "0", "1", "1", "1", "0"}), ({"1", "0", "1", "1", "1", "0", "1", "0"}), ({"0", "0", "1", "0", "0", "0", "1", "0"})})
+        Dim report = MultivariateTests.RunFromNavigator(data, Function(n) n.P_305_CochransQ_2, 305,
+            Sub(p)
+                p.Textbox1(1).Text = "1 2 3"
+                p.Textbox1(2).Text = "6"
+            End Sub)
+        ReportRun.AssertShows(report, 5.2, 0.0000005)
+        ReportRun.AssertShows(report, 0.074274, 0.0000005)
+    End Sub
+
+    ''' <summary>
+    ''' Strata (10 5 4 8), (6 7 3 9), (12 4 6 6): common odds ratio 3.156177, 95% limits 1.229160
+    ''' and 8.104278; chi-square (|28 - 22.7435| - 0.5)^2 / V = 4.656515, probability 0.030936.
+    ''' </summary>
+    <Fact>
+    Public Sub MantelHaenszelTest()
+        Dim data = Rows({({"10", "6", "12"}), ({"5", "7", "4"}), ({"4", "3", "6"}), ({"8", "9", "6"})})
+        Dim report = MultivariateTests.RunFromNavigator(data, Function(n) n.P_070_MHTest_1, 70,
+            Sub(p)
+                For k As Integer = 1 To 4
+                    p.Textbox1(k).Text = CStr(k)
+                Next
+                p.Textbox1(6).Text = "6"
+            End Sub)
+        ReportRun.AssertShows(report, 3.156177, 0.0000005)
+        ReportRun.AssertShows(report, 1.22916, 0.0000005)
+        ReportRun.AssertShows(report, 8.104278, 0.0000005)
+        ReportRun.AssertShows(report, 4.656515, 0.0000005)
+        ReportRun.AssertShows(report, 0.030936, 0.0000005)
+    End Sub
+
+End Class
