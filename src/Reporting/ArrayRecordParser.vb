@@ -10,7 +10,17 @@ Namespace Reporting
                 Case 23
                     Throw New NotImplementedException("layout 23 (ArrayRecordParser) is not in this build")
                 Case 24
-                    Throw New NotImplementedException("layout 24 (ArrayRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 5
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(2) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Confidence level", "95", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Percentile method (1-5)", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(4) = .BuildCheckBox("Stem-and-leaf plot", 1, 0, 0, "", 0, 0)
+                        lines(5) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                    End With
                 Case 27
                     Throw New NotImplementedException("layout 27 (ArrayRecordParser) is not in this build")
                 Case 28

@@ -34,4 +34,24 @@ Public Class DescriptiveProcedureTests
         ReportRun.AssertShows(report, 78, 0)
     End Sub
 
+    ''' <summary>
+    ''' 2 4 4 5 7 9 10 12: mean 6.625, SD 3.461523, 95% limits 6.625 -/+ 2.364624 * 1.223833 = 3.731094
+    ''' and 9.518906; percentiles at (n + 1) p: the 75th at 6.75 is 9 + 0.75 = 9.75, the 25th at 2.25
+    ''' is 4, so the interquartile range is 5.75.
+    ''' </summary>
+    <Fact>
+    Public Sub DescriptiveStatistics()
+        Dim rows()() As String = {"2", "4", "4", "5", "7", "9", "10", "12"}.Select(Function(v) New String() {v}).ToArray()
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_024_DescStat_1, 24,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(5).Text = "6"
+            End Sub)
+        ReportRun.AssertShows(report, 3.461523, 0.0000005)
+        ReportRun.AssertShows(report, 3.731094, 0.0000005)
+        ReportRun.AssertShows(report, 9.518906, 0.0000005)
+        ReportRun.AssertShows(report, 9.75, 0.0000005)
+        ReportRun.AssertShows(report, 5.75, 0.0000005)
+    End Sub
+
 End Class
