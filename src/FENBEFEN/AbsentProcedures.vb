@@ -4,13 +4,6 @@
 ' throws NotImplementedException naming its procedure until the class is written.
 Namespace FENBEFEN
 
-    ''' <summary>Procedure 166.</summary>
-    Friend NotInheritable Class FreqTables9
-        Friend Sub BuildTables(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (FreqTables9) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 366.</summary>
     Friend NotInheritable Class MinSpanTreeCode
         Friend Sub BuildMinSpanTree(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
@@ -43,13 +36,6 @@ Namespace FENBEFEN
     Friend NotInheritable Class TransshipmentCode
         Friend Sub GenerateReport(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (TransshipmentCode) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 397.</summary>
-    Friend NotInheritable Class DescTablesToDatabase
-        Friend Sub BuildTables(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (DescTablesToDatabase) is not in this build")
         End Sub
     End Class
 

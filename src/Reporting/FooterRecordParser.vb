@@ -8,7 +8,15 @@ Namespace Reporting
                 Case 393
                     Throw New NotImplementedException("layout 393 (FooterRecordParser) is not in this build")
                 Case 397
-                    Throw New NotImplementedException("layout 397 (FooterRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 3
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(2) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Percentile method (1-5)", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                    End With
                 Case 424
                     Throw New NotImplementedException("layout 424 (FooterRecordParser) is not in this build")
                 Case 425

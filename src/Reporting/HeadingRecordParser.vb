@@ -12,7 +12,14 @@ Namespace Reporting
                 Case 165
                     Throw New NotImplementedException("layout 165 (HeadingRecordParser) is not in this build")
                 Case 166
-                    Throw New NotImplementedException("layout 166 (HeadingRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 2
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(2) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Percent decimals", "2", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                    End With
             End Select
         End Sub
     End Module

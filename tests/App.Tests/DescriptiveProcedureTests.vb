@@ -54,4 +54,31 @@ Public Class DescriptiveProcedureTests
         ReportRun.AssertShows(report, 5.75, 0.0000005)
     End Sub
 
+    ''' <summary>3 1 2 3 3 a 1 and an empty row: 3 counted 3 times, 3 / 7 = 42.857143 percent, 6 / 7 = 85.714286 cumulative.</summary>
+    <Fact>
+    Public Sub FrequencyTable()
+        Dim rows()() As String = {"3", "1", "2", "3", "", "3", "a", "1"}.Select(Function(v) New String() {v, "0"}).ToArray()
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_166_FreqTables_1, 166,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(2).Text = "6"
+            End Sub)
+        ReportRun.AssertShows(report, 42.857143, 0.0000005)
+        ReportRun.AssertShows(report, 85.714286, 0.0000005)
+    End Sub
+
+    ''' <summary>The list's row of 2 4 4 5 7 9 10 12: quartiles at (n + 1) p are 4, 6 and 9.75, SD 3.461523.</summary>
+    <Fact>
+    Public Sub DescriptiveSummaryList()
+        Dim rows()() As String = {"2", "4", "4", "5", "7", "9", "10", "12"}.Select(Function(v) New String() {v, "1"}).ToArray()
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_397_DescStatSumList2, 397,
+            Sub(p)
+                p.Textbox1(1).Text = "1 2"
+                p.Textbox1(3).Text = "6"
+            End Sub)
+        ReportRun.AssertShows(report, 3.461523, 0.0000005)
+        ReportRun.AssertShows(report, 9.75, 0.0000005)
+        ReportRun.AssertShows(report, 6.625, 0.0000005)
+    End Sub
+
 End Class
