@@ -10,7 +10,16 @@ Namespace Reporting
                 Case 164
                     Throw New NotImplementedException("layout 164 (HeadingRecordParser) is not in this build")
                 Case 165
-                    Throw New NotImplementedException("layout 165 (HeadingRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 129
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(75) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(22) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Frequency variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(63) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(129) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Statistics", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                    End With
                 Case 166
                     text = "Variables"
                     count = 2
