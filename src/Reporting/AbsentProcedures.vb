@@ -411,13 +411,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 173.</summary>
-    Friend NotInheritable Class FrontierReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (FrontierReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 175.</summary>
     Friend NotInheritable Class OriginRegressionReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

@@ -10,7 +10,24 @@ Namespace Reporting
                 Case 172
                     Throw New NotImplementedException("layout 172 (CommentRecordParser) is not in this build")
                 Case 173
-                    Throw New NotImplementedException("layout 173 (CommentRecordParser) is not in this build")
+                    text = "Counts"
+                    count = 12
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(1) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Sample 1 true positives", "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(2) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Sample 1 false negatives", "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Sample 1 false positives", "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(4) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Sample 1 true negatives", "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(5) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Sample 2 true positives", "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(6) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Sample 2 false negatives", "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(7) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Sample 2 false positives", "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(8) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Sample 2 true negatives", "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(9) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Confidence level", "95", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(10) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Margin", "0.1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(11) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Limits (0 Wald, 8 score, 19 Newcombe)", "19", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(12) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                    End With
                 Case 174
                     Throw New NotImplementedException("layout 174 (CommentRecordParser) is not in this build")
                 Case 175

@@ -85,4 +85,28 @@ Public Class AgreementProcedureTests
         ReportRun.AssertShows(report, 0.030936, 0.0000005)
     End Sub
 
+    ''' <summary>
+    ''' Two samples (45 5 8 42) and (40 10 6 44): sensitivity 0.9 with score limits 0.786398 and
+    ''' 0.956524; Wald difference of sensitivities 0.1, SE 0.070711: its lower limit reaches -0.1 at z
+    ''' 2.828427, probability 0.002339; specificities 0.84 and 0.88 differ by -0.04, SE 0.069282,
+    ''' probabilities 0.193238 (lower) and 0.021654 (upper).
+    ''' </summary>
+    <Fact>
+    Public Sub BinaryDiagnosticTestOfTwoSamples()
+        Dim report = MultivariateTests.RunFromNavigator({}, Function(n) n.P_173_BinDiag2Sam1a, 173,
+            Sub(p)
+                Dim counts() As String = {"45", "5", "8", "42", "40", "10", "6", "44"}
+                For k As Integer = 1 To 8
+                    p.Textbox1(k).Text = counts(k - 1)
+                Next
+                p.Textbox1(11).Text = "0"
+                p.Textbox1(12).Text = "6"
+            End Sub)
+        ReportRun.AssertShows(report, 0.786398, 0.0000005)
+        ReportRun.AssertShows(report, 0.956524, 0.0000005)
+        ReportRun.AssertShows(report, 0.002339, 0.000001)
+        ReportRun.AssertShows(report, 0.193238, 0.000001)
+        ReportRun.AssertShows(report, 0.021654, 0.000001)
+    End Sub
+
 End Class
