@@ -33,7 +33,7 @@ Friend NotInheritable Class DescTablesToDatabase
         For v As Integer = 1 To count
             Dim n As Integer = ProcedureSteps.ReadSample(variables(v).Var.VarNo, values)
             ArraySorter.Sort(n, values)
-            Dim sample As Boundaries.MeanType
+            Dim sample As New Boundaries.MeanType
             sample.N = n
             For k As Integer = 1 To n
                 sample.Mean += values(k) / n

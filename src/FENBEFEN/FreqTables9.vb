@@ -32,7 +32,7 @@ Friend NotInheritable Class FreqTables9
             cell.VarNo = variables(v).Var.VarNo
             cell.InternalType = Enums._InternalType.TextOrNumeric
             Dim counts As New SortedDictionary(Of Object, Integer)(Comparer(Of Object).Create(AddressOf CompareValues))
-            Dim total, missing As Integer
+            Dim total As Integer = 0, missing As Integer = 0
             For row As Integer = 1 To CellWriter.GetCount()
                 If FilterEngine.IsRowAllowed(row) Then
                     cell.Row = row

@@ -39,7 +39,7 @@ Friend NotInheritable Class PointBiserialCorr
                 low = Math.Min(low, x(k))
             Next k
             Dim sum(1), counts(1) As Double
-            Dim meanX, meanY, sxx, syy, sxy As Double
+            Dim meanX As Double = 0, meanY As Double = 0, sxx As Double = 0, syy As Double = 0, sxy As Double = 0
             For k As Integer = 1 To n
                 Dim g As Integer = If(x(k) = low, 0, 1)
                 sum(g) += y(k)

@@ -31,7 +31,18 @@ Namespace Reporting
                 Case 174
                     Throw New NotImplementedException("layout 174 (CommentRecordParser) is not in this build")
                 Case 175
-                    Throw New NotImplementedException("layout 175 (CommentRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 6
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Units with the condition", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Of them positive", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Units without it", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(4) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Of them negative", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(5) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Confidence level", "95", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(6) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                    End With
                 Case 176
                     Throw New NotImplementedException("layout 176 (CommentRecordParser) is not in this build")
                 Case 177

@@ -38,7 +38,7 @@ Friend NotInheritable Class RunsTestReport
         For v As Integer = 1 To count
             Dim n As Integer = ProcedureSteps.ReadSample(variables(v).Var.VarNo, values)
             ArraySorter.Sort(n, values)
-            Dim sample As Boundaries.MeanType
+            Dim sample As New Boundaries.MeanType
             sample.N = n
             sample.Alpha = alpha
             For k As Integer = 1 To n

@@ -109,4 +109,25 @@ Public Class AgreementProcedureTests
         ReportRun.AssertShows(report, 0.021654, 0.000001)
     End Sub
 
+    ''' <summary>
+    ''' Six clusters: 10 of 12 units with the condition positive, sensitivity 0.833333, cluster-adjusted
+    ''' SE sqrt(5 / 4 * 0.9444) / 12 = 0.090544, design effect 0.708333; 9 of 12 without it negative,
+    ''' specificity 0.75, SE 0.135817, lower limit 0.483804.
+    ''' </summary>
+    <Fact>
+    Public Sub BinaryDiagnosticTestOfClusters()
+        Dim data = Rows({({"3", "2", "0", "4", "1", "2"}), ({"3", "1", "0", "3", "1", "2"}), ({"1", "2", "4", "0", "3", "2"}), ({"1", "2", "2", "0", "3", "1"})})
+        Dim report = MultivariateTests.RunFromNavigator(data, Function(n) n.P_175_BinDiagClus1a, 175,
+            Sub(p)
+                For k As Integer = 1 To 4
+                    p.Textbox1(k).Text = CStr(k)
+                Next
+                p.Textbox1(6).Text = "6"
+            End Sub)
+        ReportRun.AssertShows(report, 0.090544, 0.0000005)
+        ReportRun.AssertShows(report, 0.708333, 0.0000005)
+        ReportRun.AssertShows(report, 0.135817, 0.0000005)
+        ReportRun.AssertShows(report, 0.483804, 0.0000005)
+    End Sub
+
 End Class

@@ -67,10 +67,13 @@ Public Class DescriptiveProcedureTests
         ReportRun.AssertShows(report, 85.714286, 0.0000005)
     End Sub
 
-    ''' <summary>The list's row of 2 4 4 5 7 9 10 12: quartiles at (n + 1) p are 4, 6 and 9.75, SD 3.461523.</summary>
+    ''' <summary>
+    ''' The list's rows of 2 4 4 5 7 9 10 12 (quartiles at (n + 1) p 4, 6 and 9.75, SD 3.461523) and of
+    ''' 1 to 8 (mean 4.5, SD 2.449490), each from its own values.
+    ''' </summary>
     <Fact>
     Public Sub DescriptiveSummaryList()
-        Dim rows()() As String = {"2", "4", "4", "5", "7", "9", "10", "12"}.Select(Function(v) New String() {v, "1"}).ToArray()
+        Dim rows()() As String = {"2", "4", "4", "5", "7", "9", "10", "12"}.Select(Function(v, k) New String() {v, CStr(k + 1)}).ToArray()
         Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_397_DescStatSumList2, 397,
             Sub(p)
                 p.Textbox1(1).Text = "1 2"
@@ -79,6 +82,7 @@ Public Class DescriptiveProcedureTests
         ReportRun.AssertShows(report, 3.461523, 0.0000005)
         ReportRun.AssertShows(report, 9.75, 0.0000005)
         ReportRun.AssertShows(report, 6.625, 0.0000005)
+        ReportRun.AssertShows(report, 2.44949, 0.0000005)
     End Sub
 
 End Class
