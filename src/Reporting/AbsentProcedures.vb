@@ -81,13 +81,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 24.</summary>
-    Friend NotInheritable Class RunsTestReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (RunsTestReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 29.</summary>
     Friend NotInheritable Class CodeTableReport
         Friend Sub BuildTable(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -226,13 +219,6 @@ Namespace Reporting
     Friend NotInheritable Class ChartBuilder5
         Friend Sub RenderReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (ChartBuilder5) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 70.</summary>
-    Friend NotInheritable Class ReportBuilder16
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder16) is not in this build")
         End Sub
     End Class
 
@@ -383,13 +369,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 121.</summary>
-    Friend NotInheritable Class RegressionReport
-        Friend Sub Analyze(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (RegressionReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 136.</summary>
     Friend NotInheritable Class SalesComparisonCalculator
         Friend Sub GenerateReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -429,27 +408,6 @@ Namespace Reporting
     Friend NotInheritable Class T2Reporter
         Friend Sub Build(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (T2Reporter) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 165.</summary>
-    Friend NotInheritable Class OptimizationReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (OptimizationReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 173.</summary>
-    Friend NotInheritable Class FrontierReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (FrontierReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 175.</summary>
-    Friend NotInheritable Class OriginRegressionReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (OriginRegressionReport) is not in this build")
         End Sub
     End Class
 
@@ -579,24 +537,10 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 305.</summary>
-    Friend NotInheritable Class ItemAnalysisReport
-        Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ItemAnalysisReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedures 309, 310, 314, 315.</summary>
     Friend NotInheritable Class BoxPlotLabelledExporter
         Friend Sub BuildChart(ByVal formType As FENBEFEN.Enums._FormType, ByVal formOption As ReportWriter4.FormOption, ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (BoxPlotLabelledExporter) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 317.</summary>
-    Friend NotInheritable Class RateReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (RateReport) is not in this build")
         End Sub
     End Class
 
@@ -632,13 +576,6 @@ Namespace Reporting
     Friend NotInheritable Class CoincidenceReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (CoincidenceReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 16: the class is here, its entry is not.</summary>
-    Partial Class TestReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (TestReport) is not in this build")
         End Sub
     End Class
 
