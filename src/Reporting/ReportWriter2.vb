@@ -109,16 +109,7 @@ L2:
     ''' <summary>A table's title (with the group's label when there are several) and its headings.</summary>
     Private Sub StartTable(ByVal group As Integer, ByVal title As String, ByVal headings() As String)
         ReportPrinter.AddSectionEntry(1, 1, _sectionCount, _sectionList)
-        _he.TitleRuler = _rulers(5)
-        ReportPrinter.WriteTitleBlock(_he)
-        ReportPrinter.ApplyTabStops(_rulers(1), _he)
-        ReportPrinter.ApplyFormatting(_he, 1, 1)
-        ReportPrinter.WriteTitle2(title & If(_km.NumGroups > 1, ": " & _km.GroupName & " = " & _km.GroupLabels(group), ""), 0, _he)
-        ReportPrinter.ApplyTabStops(_rulers(2), _he)
-        Dim cells(11) As Object
-        Array.Copy(headings, 0, cells, 0, headings.Length)
-        ReportPrinter.WriteRow(cells(0), 0, cells(1), 0, cells(2), 0, cells(3), 0, cells(4), 0, cells(5), 0, cells(6), 0, cells(7), 0, cells(8), 0, cells(9), 0, cells(10), 0, _he)
-        ReportPrinter.ApplyFormatting(_he, 0, 0)
+        CrossProducts.StartTable(title & If(_km.NumGroups > 1, ": " & _km.GroupName & " = " & _km.GroupLabels(group), ""), headings, _he, _rulers)
     End Sub
 
     Private Shared Function Number(ByVal value As Double, ByVal format As String) As String
