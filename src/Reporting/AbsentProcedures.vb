@@ -369,13 +369,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 147.</summary>
-    Friend NotInheritable Class ReportBuilder
-        Friend Sub GenerateReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 154.</summary>
     Friend NotInheritable Class ReportBuilder18
         Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

@@ -229,4 +229,31 @@ Public Class SurvivalTests
         ReportRun.AssertShows(report, 0.263901, 0.000001)
     End Sub
 
+    ''' <summary>
+    ''' Cumulative incidence (147) of eight times with event codes 1 (interest), 2 (competing),
+    ''' 0 (censored): the incidence rises by S(t-) d1 / n to 1/8, 0.125 + 0.75/6 = 0.25, 0.25 +
+    ''' 0.625/4 = 0.40625 and 0.40625 + 0.3125 = 0.71875; the competing incidence reaches 0.125 +
+    ''' 0.46875/3 = 0.28125; the delta-method SE is sqrt(1 (7) / 8^3) = 0.116927 at time 1 and
+    ''' 0.183884 at time 4.
+    ''' </summary>
+    <Fact>
+    Public Sub CumulativeIncidenceWithCompetingRisks()
+        Dim rows()() As String = {({"1", "1"}), ({"2", "2"}), ({"3", "1"}), ({"3", "0"}), ({"4", "1"}), ({"5", "2"}), ({"6", "0"}), ({"7", "1"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_147_CumInc, 147,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(2).Text = "2"
+                p.Combobox1(4).Text = "1"
+                p.Combobox1(6).Text = "0"
+                p.Textbox1(3).Text = ""
+                p.Textbox1(7).Text = ""
+                p.Combobox1(14).Text = "6"
+            End Sub)
+        ReportRun.AssertShows(report, 0.116927, 0.000001)
+        ReportRun.AssertShows(report, 0.40625, 0.000001)
+        ReportRun.AssertShows(report, 0.183884, 0.000001)
+        ReportRun.AssertShows(report, 0.28125, 0.000001)
+        ReportRun.AssertShows(report, 0.71875, 0.000001)
+    End Sub
+
 End Class
