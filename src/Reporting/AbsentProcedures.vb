@@ -313,20 +313,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 100.</summary>
-    Friend NotInheritable Class WeibullReport
-        Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (WeibullReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 101.</summary>
-    Friend NotInheritable Class WeibullReportBuilder2
-        Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (WeibullReportBuilder2) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 104.</summary>
     Friend NotInheritable Class ReportBuilder29
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

@@ -893,7 +893,7 @@ Module WeibullEstimator
                     '*** Compute the variance covariance matrix (Fisher integrated)
                     SeSc = Math.Abs(.wMLE.Scale.Value)
                     SeSs = Math.Abs(.wMLE.Shape.Value)
-                    .LogLikelihood = -ct
+                    .LogLikelihood = ct
 
                     pm = data.Alpha / 2
                     ppm = Math.Abs(NormalDistribution.ComputeNormalQuantile(pm))

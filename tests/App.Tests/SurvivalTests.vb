@@ -256,4 +256,55 @@ Public Class SurvivalTests
         ReportRun.AssertShows(report, 0.71875, 0.000001)
     End Sub
 
+    ''' <summary>
+    ''' Beta fit (101) of ten values on (0, 1): mean 0.446, variance 0.019538 give the moment
+    ''' estimates P = 4.679124, Q = 6.304735; the likelihood, maximized independently
+    ''' (Nelder-Mead on the log-gamma form), peaks at P = 5.39983, Q = 7.29800 with log
+    ''' likelihood 6.014707.
+    ''' </summary>
+    <Fact>
+    Public Sub BetaDistributionFit()
+        Dim rows()() As String = {({"0.2"}), ({"0.35"}), ({"0.5"}), ({"0.41"}), ({"0.62"}), ({"0.28"}), ({"0.55"}), ({"0.45"}), ({"0.3"}), ({"0.6"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_101_BetaFit, 101,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(4).Text = ""
+                p.Textbox1(5).Text = ""
+                p.Combobox1(7).Text = "0"
+                p.Combobox1(9).Text = "1"
+                p.Combobox1(13).Text = "0.0000001"
+                p.Combobox1(18).Text = "6"
+            End Sub)
+        ReportRun.AssertShows(report, 4.679124, 0.000001)
+        ReportRun.AssertShows(report, 6.304735, 0.000001)
+        ReportRun.AssertShows(report, 5.39983, 0.0001)
+        ReportRun.AssertShows(report, 7.298, 0.0001)
+        ReportRun.AssertShows(report, 6.014707, 0.000001)
+    End Sub
+
+    ''' <summary>
+    ''' Gamma fit (100) of ten uncensored times above threshold 0: with M = ln(3.31 / geometric
+    ''' mean) = 0.108423, Greenwood and Durand's approximation of the likelihood's maximum gives
+    ''' shape (0.5000876 + 0.1648852 M - 0.0544274 M^2) / M = 4.771365 (the exact maximum, found
+    ''' by golden section, is 4.771945) and scale 3.31 / shape = 0.693722; the log likelihood
+    ''' there is -17.609128.
+    ''' </summary>
+    <Fact>
+    Public Sub GammaDistributionFit()
+        Dim rows()() As String = {({"2.1"}), ({"3.5"}), ({"1.2"}), ({"4.8"}), ({"2.9"}), ({"6.1"}), ({"3.3"}), ({"2.4"}), ({"5"}), ({"1.8"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_100_GammaFit, 100,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(3).Text = ""
+                p.Textbox1(4).Text = ""
+                p.Textbox1(5).Text = ""
+                p.Combobox1(7).Text = "0"
+                p.Combobox1(13).Text = "0.0000000001"
+                p.Combobox1(18).Text = "6"
+            End Sub)
+        ReportRun.AssertShows(report, 4.771365, 0.000001)
+        ReportRun.AssertShows(report, 0.693722, 0.000001)
+        ReportRun.AssertShows(report, -17.609128, 0.000001)
+    End Sub
+
 End Class
