@@ -12,13 +12,80 @@ Namespace Reporting
                 Case 392
                     Throw New NotImplementedException("layout 392 (GroupEndRecordParser) is not in this build")
                 Case 395
-                    Throw New NotImplementedException("layout 395 (GroupEndRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 109
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Y variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(13) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "X variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(20) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(43) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Confidence (%)", "95", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(49) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(40) = .BuildCheckBox("Coefficients", 1, 0, 0, "", 0, 0)
+                        lines(41) = .BuildCheckBox("Summary", 1, 0, 0, "", 0, 0)
+                        lines(42) = .BuildCheckBox("Estimates", 1, 0, 0, "", 0, 0)
+                        lines(44) = .BuildCheckBox("Tau test", 1, 0, 0, "", 0, 0)
+                        lines(45) = .BuildCheckBox("Cusum test", 1, 0, 0, "", 0, 0)
+                        lines(50) = .BuildCheckBox("Data rows", 0, 0, 0, "", 0, 0)
+                        lines(100) = .BuildCheckBox("Regression plot", 0, 0, 0, "", 0, 0)
+                        lines(101) = .DemingRegressionCommand(FENBEFEN.Enums._PlotSubType.OneGroup, 102, lines)
+                        lines(106) = .BuildCheckBox("Groups in one plot", 0, 0, 0, "", 0, 0)
+                        lines(107) = .BuildCheckBox("Residual plot", 0, 0, 0, "", 0, 0)
+                        lines(108) = .ScatterPlotCommand(FENBEFEN.Enums._PlotSubType.ResidvsX, 109, lines)
+                    End With
                 Case 396
-                    Throw New NotImplementedException("layout 396 (GroupEndRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 109
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Y variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(13) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "X variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(20) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(43) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Confidence (%)", "95", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(49) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(40) = .BuildCheckBox("Coefficients", 1, 0, 0, "", 0, 0)
+                        lines(41) = .BuildCheckBox("Summary", 1, 0, 0, "", 0, 0)
+                        lines(42) = .BuildCheckBox("Estimates", 1, 0, 0, "", 0, 0)
+                        lines(44) = .BuildCheckBox("Tau test", 1, 0, 0, "", 0, 0)
+                        lines(50) = .BuildCheckBox("Data rows", 0, 0, 0, "", 0, 0)
+                        lines(100) = .BuildCheckBox("Regression plot", 0, 0, 0, "", 0, 0)
+                        lines(101) = .DemingRegressionCommand(FENBEFEN.Enums._PlotSubType.OneGroup, 102, lines)
+                        lines(106) = .BuildCheckBox("Groups in one plot", 0, 0, 0, "", 0, 0)
+                        lines(107) = .BuildCheckBox("Residual plot", 0, 0, 0, "", 0, 0)
+                        lines(108) = .ScatterPlotCommand(FENBEFEN.Enums._PlotSubType.ResidvsX, 109, lines)
+                    End With
                 Case 398
                     Throw New NotImplementedException("layout 398 (GroupEndRecordParser) is not in this build")
                 Case 399
-                    Throw New NotImplementedException("layout 399 (GroupEndRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 63
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Frequency variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(46) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Tails (0 both, 1 upper, 2 lower)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(37) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Coverage (%)", "95", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(36) = .BuildCheckBox("Percentiles instead of coverage", 0, 0, 0, "", 0, 0)
+                        lines(32) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Lower percentile", "2.5", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(33) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Upper percentile", "97.5", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(63) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Upper one-sided (%)", "95", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(61) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Lower one-sided (%)", "5", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(39) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Confidence (%)", "90", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(56) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Robust iterations", "20", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(59) = .BuildCheckBox("Bootstrap robust limits", 0, 0, 0, "", 0, 0)
+                        lines(60) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Bootstrap samples", "1000", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(26) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Label width", "20", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(15) = .BuildCheckBox("Descriptive statistics", 1, 0, 0, "", 0, 0)
+                        lines(49) = .BuildCheckBox("Limits summary", 1, 0, 0, "", 0, 0)
+                        lines(16) = .BuildCheckBox("Percentiles", 1, 0, 0, "", 0, 0)
+                        lines(20) = .BuildCheckBox("Normal limits", 1, 0, 0, "", 0, 0)
+                        lines(17) = .BuildCheckBox("Nonparametric limits", 1, 0, 0, "", 0, 0)
+                        lines(21) = .BuildCheckBox("Robust limits", 1, 0, 0, "", 0, 0)
+                    End With
             End Select
         End Sub
     End Module

@@ -12,7 +12,24 @@ Namespace Reporting
                 Case 333
                     Throw New NotImplementedException("layout 333 (LayoutRecordParser) is not in this build")
                 Case 334
-                    Throw New NotImplementedException("layout 334 (LayoutRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 50
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(2) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(1) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Values (0 numbers, 1 two kinds, 2 kinds)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(17) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(18) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Largest n for exact tests", "5000", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(11) = .BuildCheckBox("Exact runs test", 1, 0, 0, "", 0, 0)
+                        lines(12) = .BuildCheckBox("Normal runs test", 1, 0, 0, "", 0, 0)
+                        lines(13) = .BuildCheckBox("Corrected normal runs test", 1, 0, 0, "", 0, 0)
+                        lines(14) = .BuildCheckBox("Exact up and down test", 1, 0, 0, "", 0, 0)
+                        lines(15) = .BuildCheckBox("Normal up and down test", 1, 0, 0, "", 0, 0)
+                        lines(16) = .BuildCheckBox("Corrected up and down test", 1, 0, 0, "", 0, 0)
+                        lines(8) = .BuildCheckBox("Summary", 1, 0, 0, "", 0, 0)
+                        lines(30) = .BuildCheckBox("Sequence plot", 0, 0, 0, "", 0, 0)
+                    End With
             End Select
         End Sub
     End Module

@@ -1,12 +1,18 @@
 Imports Reporting
 
 ''' <summary>
-''' Method comparison jobs whose panel layouts are absent from this build, run through their
-''' builders as the panel's Run would (plots off), on ten paired readings x (C1) and y (C2).
+''' Method comparison jobs run from their menu items on ten paired readings x (C1) and y (C2), the
+''' panels' fields set as a user sets them (plots off, as the panels start).
 ''' </summary>
 Public Class MethodComparisonJobTests
 
     Private Shared ReadOnly Pairs()() As String = {({"10.2", "10.0"}), ({"12.1", "12.8"}), ({"9.8", "9.1"}), ({"15.3", "15.9"}), ({"11.0", "11.5"}), ({"13.4", "12.6"}), ({"8.9", "9.3"}), ({"14.2", "13.5"}), ({"16.8", "17.9"}), ({"7.5", "7.9"})}
+
+    ''' <summary>The Passing-Bablok panels: y C2, x C1.</summary>
+    Private Shared Sub SetYAndX(ByVal p As FENBEFEN.PanelFrm)
+        p.Textbox1(3).Text = "2"
+        p.Textbox1(13).Text = "1"
+    End Sub
 
     ''' <summary>
     ''' Two-sample t test (316) of C1 against C2: means 11.92 and 12.05, pooled t -0.0946945 on 18
@@ -15,9 +21,13 @@ Public Class MethodComparisonJobTests
     ''' </summary>
     <Fact>
     Public Sub TwoSampleTTestOfTwoColumns()
-        ' Two columns (122 = 1), C1 and C2, 95% limits, test alpha 0.05.
-        Dim settings = ReportRun.Cells(122, 1, 123, "1", 124, "2", 142, 95, 70, 0.05)
-        Dim report = ReportRun.Report(Pairs, Sub(panel) Call New BoxPlotReport().BuildReport(316, settings, panel))
+        ' Two columns, C1 and C2; the panel's 95% limits and test alpha 0.05.
+        Dim report = MultivariateTests.RunFromNavigator(Pairs, Function(n) n.P_316_TTest2NI, 316,
+            Sub(p)
+                p.Checkbox1(122).CheckState = CheckState.Checked
+                p.Textbox1(123).Text = "1"
+                p.Textbox1(124).Text = "2"
+            End Sub)
         ReportRun.AssertShows(report, -0.0946945, 0.0000001)
         ReportRun.AssertShows(report, 0.9256037, 0.0000001)
         ReportRun.AssertShows(report, -3.014221, 0.000001)
@@ -32,9 +42,8 @@ Public Class MethodComparisonJobTests
     ''' </summary>
     <Fact>
     Public Sub PassingBablokSlopeAndIntercept()
-        ' Y C2, X C1, the coefficient and estimate sections, 95% limits.
-        Dim settings = ReportRun.Cells(3, "2", 13, "1", 40, 1, 42, 1, 43, 95)
-        Dim report = ReportRun.Report(Pairs, Sub(panel) Call New DemingRegressionReport3().LoadReport(395, settings, panel))
+        ' Y C2, X C1; the panel's sections and 95% limits.
+        Dim report = MultivariateTests.RunFromNavigator(Pairs, Function(n) n.P_395_PasBabReg11, 395, Sub(p) SetYAndX(p))
         ReportRun.AssertShows(report, 1.047619, 0.000001)
         ReportRun.AssertShows(report, -0.07619, 0.000001)
         ReportRun.AssertShows(report, 0.79661, 0.000001)
@@ -50,8 +59,7 @@ Public Class MethodComparisonJobTests
     ''' </summary>
     <Fact>
     Public Sub ShiftedMedianSlopeAndIntercept()
-        Dim settings = ReportRun.Cells(3, "2", 13, "1", 40, 1, 42, 1, 43, 95)
-        Dim report = ReportRun.Report(Pairs, Sub(panel) Call New DemingRegressionReport2().BuildReport(396, settings, panel))
+        Dim report = MultivariateTests.RunFromNavigator(Pairs, Function(n) n.P_396_PasBabReg21, 396, Sub(p) SetYAndX(p))
         ReportRun.AssertShows(report, 1.065217, 0.000001)
         ReportRun.AssertShows(report, 0.8125, 0.000001)
         ReportRun.AssertShows(report, 1.333333, 0.000001)
@@ -67,9 +75,8 @@ Public Class MethodComparisonJobTests
     <Fact>
     Public Sub NormalReferenceLimitsWithConfidenceLimits()
         Dim rows()() As String = {({"4.1"}), ({"5.3"}), ({"4.8"}), ({"6.0"}), ({"5.1"}), ({"4.6"}), ({"5.7"}), ({"5.0"}), ({"4.4"}), ({"5.5"}), ({"4.9"}), ({"5.2"})}
-        ' Variable C1, two-sided (46 = 0) 95% coverage, 90% confidence, the limits section (20).
-        Dim settings = ReportRun.Cells(1, "1", 46, 0, 36, 0, 37, 95, 39, 90, 31, 0, 20, 1, 26, 20)
-        Dim report = ReportRun.Report(rows, Sub(panel) Call New FENBEFEN.ReferenceIntervals().ComputeReferenceIntervals(399, settings, panel))
+        ' Variable C1; the panel's two-sided 95% coverage and 90% confidence.
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_399_RefInt1a, 399, Sub(p) p.Textbox1(1).Text = "1")
         ReportRun.AssertShows(report, 3.98793, 0.000001)
         ReportRun.AssertShows(report, 6.11207, 0.000001)
         ReportRun.AssertShows(report, 3.315588, 0.000001)

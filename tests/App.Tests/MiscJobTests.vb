@@ -18,14 +18,12 @@ Public Class MiscJobTests
     ''' Runs test (334) of 3 8 1 9 4 7 2 6 5 10 about its mean 5.5: ten runs of five above and five
     ''' below, exact chance of ten or more 2/C(10,5) = 0.007937 (two-sided 0.015873); normal mean
     ''' 6, variance 20/9, z 2.683282; nine runs up and down of ten values, as many or more in
-    ''' 2 * 50521 of the 10! orders (0.027844). The panel's layout is not in this build, so the
-    ''' builder is run as its Run item runs it, on the cells it reads.
+    ''' 2 * 50521 of the 10! orders (0.027844).
     ''' </summary>
     <Fact>
     Public Sub RunsAboveAndBelowTheMeanAndUpAndDown()
         Dim rows()() As String = {({"3"}), ({"8"}), ({"1"}), ({"9"}), ({"4"}), ({"7"}), ({"2"}), ({"6"}), ({"5"}), ({"10"})}
-        Dim settings = ReportRun.Cells(1, 0, 2, "1", 3, 0, 8, 0, 9, 0, 10, 0, 30, 0, 11, 1, 12, 1, 13, 1, 14, 1, 15, 1, 16, 1, 17, 0.05, 18, 5000)
-        Dim report = ReportRun.Report(rows, Sub(panel) Call New ReportBuilder26().LoadLayout(334, settings, panel))
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_334_RunsAnalysis_1, 334, Sub(p) p.Textbox1(2).Text = "1")
         ReportRun.AssertShows(report, 0.007937, 0.000001)
         ReportRun.AssertShows(report, 0.015873, 0.000001)
         ReportRun.AssertShows(report, 2.683282, 0.000001)

@@ -16,10 +16,15 @@ Public Class RegressionBuilderTests
     <Fact>
     Public Sub NonInferiorityTTestComparesTwoColumns()
         Dim rows()() As String = {({"5.1", "4.2"}), ({"6.3", "5.0"}), ({"5.8", "4.9"}), ({"7.0", "5.6"}), ({"6.1", "4.4"}), ({"5.5", ""})}
-        ' Two-column input (122) of columns 1 and 2 (123, 124), confidence 95% (142), margin 1
-        ' (69) above zero (2), tests at alpha 0.05 (70).
-        Dim settings = ReportRun.Cells(122, 1, 123, "1", 124, "2", 142, 95, 2, 0, 69, 1, 70, 0.05)
-        Dim report = ReportRun.Report(rows, Sub(panel) Call New AnalysisParameters().LoadPanel(414, settings, panel))
+        ' Two-column input of columns 1 and 2, margin 1 (above zero, as the panel starts); the
+        ' panel's 95% confidence and alpha 0.05.
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_414_TTest2NI, 414,
+            Sub(p)
+                p.Checkbox1(122).CheckState = CheckState.Checked
+                p.Textbox1(123).Text = "1"
+                p.Textbox1(124).Text = "2"
+                p.Textbox1(69).Text = "1"
+            End Sub)
         ReportRun.AssertShows(report, 0.393996, 0.000001)
         ReportRun.AssertShows(report, 0.30457, 0.000001)
         ReportRun.AssertShows(report, 1.988763, 0.000001)
