@@ -6,7 +6,13 @@ Namespace Reporting
         Public Sub Parse(ByRef recordType As Integer, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
             Select Case recordType
                 Case 330
-                    Throw New NotImplementedException("layout 330 (LayoutRecordParser) is not in this build")
+                    text = "Variables" & StringTable.GetString(233995) & "Options"
+                    count = 253
+                    ReDim lines(count)
+                    StyleRecordParser.BuildSubgroupFields(lines, calculator)
+                    StyleRecordParser.BuildChartOptions(lines, calculator)
+                    lines(14) = calculator.BuildCheckBox("Spread from standard deviations", 0, 0, 0, "", 0, 0)
+                    lines(20) = calculator.HistogramCommand(FENBEFEN.Enums._HistoPlotSubType.Regular, 21, lines)
                 Case 331
                     Throw New NotImplementedException("layout 331 (LayoutRecordParser) is not in this build")
                 Case 333

@@ -1,10 +1,11 @@
 Imports Reporting
 
 ''' <summary>
-''' The control chart procedures whose panel layout is not in this build, run as their panel's Run
-''' does on data typed into the sheet, their reports against values worked independently (python:
-''' the subgroup means, ranges and standard deviations, c4(3) = 0.886227, and the p, np, c and u
-''' limits from their usual formulas). Plots are off (metafiles cannot be read back under Mono).
+''' The control chart procedures run from their menu items on data typed into the sheet, their
+''' panels' fields set as a user sets them, the reports against values worked independently
+''' (python: the subgroup means, ranges and standard deviations, c4(3) = 0.886227, and the p, np, c
+''' and u limits from their usual formulas). Plots are off, as the panels start (metafiles cannot be
+''' read back under Mono).
 ''' </summary>
 Public Class ControlChartJobTests
 
@@ -15,17 +16,28 @@ Public Class ControlChartJobTests
     Shared ReadOnly Counts()() As String = {({"2", "50"}), ({"3", "50"}), ({"2", "50"}), ({"4", "50"}), ({"3", "50"}), ({"2", "50"}), ({"3", "50"}), ({"16", "50"})}
 
     ''' <summary>
-    ''' The variables charts' cells: subgroups in rows (input type 207 = 1, their columns in cell 1),
-    ''' 3 and 2 sigma lines (12, 13), the summary (46), capability (47) and out-of-limit (48)
-    ''' sections on, and any further cells given.
+    ''' Opens the chart's panel from its menu item, types the given text fields (cell, text, ...)
+    ''' and runs it. The variables charts start with subgroups across columns, 3 and 2 sigma lines
+    ''' and the summary, capability and out-of-limit sections; the attribute charts with 3 sigma
+    ''' limits and the out-of-limit section.
     ''' </summary>
-    Private Shared Function SubgroupCells(ParamArray more() As Object) As ReportTypes.CellRecord()
-        Return ReportRun.Cells(New Object() {207, 1, 1, "1 2 3", 12, 3, 13, 2, 46, 1, 47, 1, 48, 1}.Concat(more).ToArray())
+    Private Shared Function RunChart(ByVal rows()() As String, ByVal item As Func(Of FENBEFEN.PassForm, ToolStripMenuItem), ByVal id As Integer, ParamArray fields() As String) As String
+        Return MultivariateTests.RunFromNavigator(rows, item, id,
+            Sub(p)
+                For k As Integer = 0 To fields.Length - 1 Step 2
+                    p.Textbox1(CInt(fields(k))).Text = fields(k + 1)
+                Next
+            End Sub)
     End Function
 
-    ''' <summary>The attribute charts' cells: the sample sizes (cell 1), the counts (cell 2), 3 sigma limits (13), the out-of-limit section (61).</summary>
-    Private Shared Function CountCells() As ReportTypes.CellRecord()
-        Return ReportRun.Cells(1, "2", 2, "1", 13, 3, 61, 1)
+    ''' <summary>The subgroups' columns C1 to C3 (cell 1), and any further fields given.</summary>
+    Private Shared Function RunSubgroups(ByVal item As Func(Of FENBEFEN.PassForm, ToolStripMenuItem), ByVal id As Integer, ParamArray more() As String) As String
+        Return RunChart(Subgroups, item, id, New String() {"1", "1 2 3"}.Concat(more).ToArray())
+    End Function
+
+    ''' <summary>The attribute charts: the sample sizes in C2 (cell 1), the counts in C1 (cell 2).</summary>
+    Private Shared Function RunCounts(ByVal item As Func(Of FENBEFEN.PassForm, ToolStripMenuItem), ByVal id As Integer) As String
+        Return RunChart(Counts, item, id, "1", "2", "2", "1")
     End Function
 
     ' Grand mean 10.327778, mean range 0.533333, mean s 0.274234, sigma from s-bar/c4 0.309440,
@@ -34,7 +46,7 @@ Public Class ControlChartJobTests
 
     <Fact>
     Public Sub XbarChart321ShowsSubgroupSpread()
-        Dim report = ReportRun.Report(Subgroups, Sub(p) Call New XbarChartBuilder3().LoadXbarParameters(321, SubgroupCells(), p))
+        Dim report = RunSubgroups(Function(n) n.P_321_XbarRChart1, 321)
         ReportRun.AssertShows(report, 10.327778, 0.00001)
         ReportRun.AssertShows(report, 0.533333, 0.00001)
         ReportRun.AssertShows(report, 0.309440, 0.00001)
@@ -43,7 +55,7 @@ Public Class ControlChartJobTests
 
     <Fact>
     Public Sub XbarSChart322ListsTheHighSubgroup()
-        Dim report = ReportRun.Report(Subgroups, Sub(p) Call New ChartBuilder2().BuildChart(322, SubgroupCells(), p))
+        Dim report = RunSubgroups(Function(n) n.P_322_XbarSChart1, 322)
         ReportRun.AssertShows(report, 0.274234, 0.00001)
         ReportRun.AssertShows(report, 11.533333, 0.00001)
         ReportRun.AssertShows(report, 0.152753, 0.00001)
@@ -51,8 +63,8 @@ Public Class ControlChartJobTests
 
     <Fact>
     Public Sub XbarChart323OnPooledSigmaListsTheHighSubgroup()
-        ' Cell 15 = 1: sigma from the pooled standard deviation.
-        Dim report = ReportRun.Report(Subgroups, Sub(p) Call New XbarChartBuilder().LoadChartParameters(323, SubgroupCells(15, 1), p))
+        ' Sigma 1: the pooled standard deviation.
+        Dim report = RunSubgroups(Function(n) n.P_323_XbarChart1, 323, "15", "1")
         ReportRun.AssertShows(report, 0.286744, 0.00001)
         ReportRun.AssertShows(report, 11.533333, 0.00001)
         ReportRun.AssertShows(report, 0.3, 0.00001)
@@ -60,7 +72,7 @@ Public Class ControlChartJobTests
 
     <Fact>
     Public Sub ControlChart324ShowsSubgroupSpread()
-        Dim report = ReportRun.Report(Subgroups, Sub(p) Call New ChartCalculator().BuildControlChart(324, SubgroupCells(), p))
+        Dim report = RunSubgroups(Function(n) n.P_324_RChart1, 324)
         ReportRun.AssertShows(report, 0.533333, 0.00001)
         ReportRun.AssertShows(report, 0.274234, 0.00001)
         ReportRun.AssertShows(report, 0.286744, 0.00001)
@@ -68,7 +80,7 @@ Public Class ControlChartJobTests
 
     <Fact>
     Public Sub ControlChart325ShowsSubgroupSpread()
-        Dim report = ReportRun.Report(Subgroups, Sub(p) Call New ControlChartBuilder().ConfigureChartFromParameters(325, SubgroupCells(), p))
+        Dim report = RunSubgroups(Function(n) n.P_325_sChart1, 325)
         ReportRun.AssertShows(report, 0.274234, 0.00001)
         ReportRun.AssertShows(report, 0.309440, 0.00001)
         ReportRun.AssertShows(report, 0.286744, 0.00001)
@@ -76,9 +88,9 @@ Public Class ControlChartJobTests
 
     <Fact>
     Public Sub ControlChart326ShowsPooledLimits()
-        ' Cell 15 = 1: the range chart. Grand mean -+3 and -+4 pooled s: 9.467545, 11.188010,
+        ' Sigma 1: the range chart. Grand mean -+3 and -+4 pooled s: 9.467545, 11.188010,
         ' 9.180801, 11.474754.
-        Dim report = ReportRun.Report(Subgroups, Sub(p) Call New ControlChartCalculator2().ConfigureXbarChart(326, SubgroupCells(15, 1), p))
+        Dim report = RunSubgroups(Function(n) n.P_326_CUSUMChart1, 326, "15", "1")
         ReportRun.AssertShows(report, 10.327778, 0.00001)
         ReportRun.AssertShows(report, 9.467545, 0.00001)
         ReportRun.AssertShows(report, 11.18801, 0.00001)
@@ -87,7 +99,7 @@ Public Class ControlChartJobTests
 
     <Fact>
     Public Sub ControlChart327ListsTheHighSubgroup()
-        Dim report = ReportRun.Report(Subgroups, Sub(p) Call New ChartLimitCalculator().LoadChartParameters(327, SubgroupCells(15, 1), p))
+        Dim report = RunSubgroups(Function(n) n.P_327_MoveAveChart1, 327, "15", "1")
         ReportRun.AssertShows(report, 10.327778, 0.00001)
         ReportRun.AssertShows(report, 0.286744, 0.00001)
         ReportRun.AssertShows(report, 11.533333, 0.00001)
@@ -95,7 +107,7 @@ Public Class ControlChartJobTests
 
     <Fact>
     Public Sub ControlChart328ListsTheHighSubgroup()
-        Dim report = ReportRun.Report(Subgroups, Sub(p) Call New XbarChartBuilder2().ApplyChartSettings(328, SubgroupCells(15, 1), p))
+        Dim report = RunSubgroups(Function(n) n.P_328_EWMAChart1, 328, "15", "1")
         ReportRun.AssertShows(report, 10.327778, 0.00001)
         ReportRun.AssertShows(report, 0.286744, 0.00001)
         ReportRun.AssertShows(report, 11.533333, 0.00001)
@@ -103,21 +115,21 @@ Public Class ControlChartJobTests
 
     <Fact>
     Public Sub IndividualsChart329ShowsMovingRanges()
-        ' C1 alone as the response (cell 208): mean 10.466667, moving ranges 0.3 0.6 0.2 0.5 0.9,
+        ' C1 alone as the variable: mean 10.466667, moving ranges 0.3 0.6 0.2 0.5 0.9,
         ' their mean 0.5.
-        Dim report = ReportRun.Report(Subgroups, Sub(p) Call New ControlChartBuilder2().BuildXbarChart(329, SubgroupCells(208, "1"), p))
+        Dim report = RunChart(Subgroups, Function(n) n.P_329_IndMoveRangeChart1, 329, "208", "1")
         ReportRun.AssertShows(report, 10.466667, 0.00001)
         ReportRun.AssertShows(report, 0.5, 0.00001)
     End Sub
 
     <Fact>
     Public Sub Capability330FromPooledSigma()
-        ' Limits 9 and 11, target 10, sigma the pooled s (cell 15 = 1), alpha 0.05 (cell 19):
+        ' Limits 9 and 11, target 10, sigma the pooled s (1), the panel's alpha 0.05:
         ' Cp 2 / (6 s) 1.162476, its interval Cp sqrt(chi2(0.025 / 0.975, 17) / 17) 0.775427 to
         ' 1.549168; Cpk (11 - mean) / (3 s) 0.781442 -+ 1.959964 sqrt(17 / (9 18 15) + Cpk^2 / 30
         ' (1 + 6 / 17)) 0.417210 to 1.145675; Cpm 2 / (6 sqrt(s^2 + (mean - 10)^2)) 0.765403; 3 of
         ' the 18 values above 11 (16.6667 %), 0.953072 % expected above from the normal.
-        Dim report = ReportRun.Report(Subgroups, Sub(p) Call New CapabilityAnalyzer().BuildXbarChart(330, SubgroupCells(33, "9", 34, "11", 35, "10", 15, 1, 19, 0.05), p))
+        Dim report = RunSubgroups(Function(n) n.P_330_Capability1, 330, "33", "9", "34", "11", "35", "10", "15", "1")
         ReportRun.AssertShows(report, 1.162476, 0.000001)
         ReportRun.AssertShows(report, 0.775427, 0.000001)
         ReportRun.AssertShows(report, 1.549168, 0.000001)
@@ -135,7 +147,7 @@ Public Class ControlChartJobTests
     <Fact>
     Public Sub PChart352ListsTheHighSample()
         ' p-bar -+ 3 sqrt(p-bar (1 - p-bar) / 50).
-        Dim report = ReportRun.Report(Counts, Sub(p) Call New XbarChartBuilder5().BuildXbarChart(352, CountCells(), p))
+        Dim report = RunCounts(Function(n) n.P_352_PChart1, 352)
         ReportRun.AssertShows(report, 0.32, 0.00001)
         ReportRun.AssertShows(report, -0.032383, 0.000001)
         ReportRun.AssertShows(report, 0.207383, 0.000001)
@@ -144,7 +156,7 @@ Public Class ControlChartJobTests
     <Fact>
     Public Sub NpChart353ListsTheHighSample()
         ' 50 p-bar -+ 3 sqrt(50 p-bar (1 - p-bar)).
-        Dim report = ReportRun.Report(Counts, Sub(p) Call New XbarChartBuilder4().BuildXbarChart(353, CountCells(), p))
+        Dim report = RunCounts(Function(n) n.P_353_NPChart1, 353)
         ReportRun.AssertShows(report, 16, 0.00001)
         ReportRun.AssertShows(report, -1.619138, 0.00001)
         ReportRun.AssertShows(report, 10.369138, 0.00001)
@@ -153,7 +165,7 @@ Public Class ControlChartJobTests
     <Fact>
     Public Sub CChart354ListsTheHighSample()
         ' c-bar 4.375 -+ 3 sqrt(c-bar).
-        Dim report = ReportRun.Report(Counts, Sub(p) Call New ChartCalculator2().BuildXbarChart(354, CountCells(), p))
+        Dim report = RunCounts(Function(n) n.P_354_CChart1, 354)
         ReportRun.AssertShows(report, -1.89995, 0.00001)
         ReportRun.AssertShows(report, 10.64995, 0.00001)
     End Sub
@@ -161,7 +173,7 @@ Public Class ControlChartJobTests
     <Fact>
     Public Sub UChart355ListsTheHighSample()
         ' u-bar 0.0875 -+ 3 sqrt(u-bar / 50).
-        Dim report = ReportRun.Report(Counts, Sub(p) Call New ChartBuilder4().BuildControlChart(355, CountCells(), p))
+        Dim report = RunCounts(Function(n) n.P_355_UChart1, 355)
         ReportRun.AssertShows(report, 0.32, 0.00001)
         ReportRun.AssertShows(report, -0.037999, 0.000001)
         ReportRun.AssertShows(report, 0.212999, 0.000001)
