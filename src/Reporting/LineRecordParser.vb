@@ -6,15 +6,86 @@ Namespace Reporting
         Public Sub Parse(ByRef recordType As Integer, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
             Select Case recordType
                 Case 361
-                    Throw New NotImplementedException("layout 361 (LineRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 22
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Decision variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(21) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Row type variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Relation variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Right side variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(22) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Label variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(9) = .BuildCheckBox("Maximize", 0, 0, 0, "", 0, 0)
+                        lines(13) = .BuildCheckBox("Decision variables", 1, 0, 0, "", 0, 0)
+                        lines(14) = .BuildCheckBox("Constraint matrix", 1, 0, 0, "", 0, 0)
+                        lines(10) = .BuildCheckBox("Constraints", 1, 0, 0, "", 0, 0)
+                    End With
                 Case 362
-                    Throw New NotImplementedException("layout 362 (LineRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 22
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Continuous variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(4) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Integer variables", "", 0, 2, 400, 0, 0, "", 0, 0)
+                        lines(11) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Binary variables", "", 0, 2, 400, 0, 0, "", 0, 0)
+                        lines(21) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Row type variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Relation variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Right side variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(22) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Label variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(9) = .BuildCheckBox("Maximize", 0, 0, 0, "", 0, 0)
+                        lines(13) = .BuildCheckBox("Decision variables", 1, 0, 0, "", 0, 0)
+                        lines(14) = .BuildCheckBox("Constraint matrix", 1, 0, 0, "", 0, 0)
+                        lines(10) = .BuildCheckBox("Constraints", 1, 0, 0, "", 0, 0)
+                    End With
                 Case 363
-                    Throw New NotImplementedException("layout 363 (LineRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 24
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Linear columns", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(4) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Quadratic columns", "", 0, 2, 400, 0, 0, "", 0, 0)
+                        lines(11) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Half-form quadratic columns", "", 0, 2, 400, 0, 0, "", 0, 0)
+                        lines(9) = .BuildCheckBox("Half form", 0, 0, 0, "", 0, 0)
+                        lines(15) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Row type variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Relation variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Right side variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(24) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Label variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(23) = .BuildCheckBox("Maximize", 0, 0, 0, "", 0, 0)
+                        lines(13) = .BuildCheckBox("Solution", 1, 0, 0, "", 0, 0)
+                        lines(14) = .BuildCheckBox("Constraint matrix", 1, 0, 0, "", 0, 0)
+                        lines(10) = .BuildCheckBox("Constraints", 1, 0, 0, "", 0, 0)
+                        lines(17) = .BuildCheckBox("Quadratic matrix", 1, 0, 0, "", 0, 0)
+                        lines(21) = .BuildCheckBox("Quadratic matrix triangle", 0, 0, 0, "", 0, 0)
+                    End With
                 Case 364
-                    Throw New NotImplementedException("layout 364 (LineRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 22
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Cost columns", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(4) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Total variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(21) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Row type variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(22) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Label variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(9) = .BuildCheckBox("Maximize", 0, 0, 0, "", 0, 0)
+                        lines(14) = .BuildCheckBox("Costs", 1, 0, 0, "", 0, 0)
+                        lines(13) = .BuildCheckBox("Shipments", 1, 0, 0, "", 0, 0)
+                    End With
                 Case 365
-                    Throw New NotImplementedException("layout 365 (LineRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 22
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Cost columns", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(22) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Label variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(9) = .BuildCheckBox("Maximize", 0, 0, 0, "", 0, 0)
+                        lines(14) = .BuildCheckBox("Cost matrix", 1, 0, 0, "", 0, 0)
+                        lines(13) = .BuildCheckBox("Assignments", 1, 0, 0, "", 0, 0)
+                    End With
                 Case 366
                     Throw New NotImplementedException("layout 366 (LineRecordParser) is not in this build")
                 Case 367

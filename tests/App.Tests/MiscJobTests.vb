@@ -100,4 +100,16 @@ Public Class MiscJobTests
         ReportRun.AssertShows(report, 2.0631, 0.0001)
     End Sub
 
+    ''' <summary>
+    ''' Assignment (365) of three rows to the cost columns C1 to C3 (14 11 13 / 12 10 15 / 13 12 12),
+    ''' least cost: row 1 to C2, row 2 to C1, row 3 to C3, total 11 + 12 + 12 = 35 (the other five
+    ''' orders cost 36 to 41, by hand).
+    ''' </summary>
+    <Fact>
+    Public Sub AssignmentOfLeastCost()
+        Dim rows()() As String = {({"14", "11", "13"}), ({"12", "10", "15"}), ({"13", "12", "12"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_365_Assign, 365, Sub(p) p.Textbox1(1).Text = "1 2 3")
+        ReportRun.AssertShows(report, 35, 0)
+    End Sub
+
 End Class
