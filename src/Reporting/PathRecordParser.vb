@@ -6,11 +6,143 @@ Namespace Reporting
         Public Sub Parse(ByRef recordType As Integer, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
             Select Case recordType
                 Case 370
-                    Throw New NotImplementedException("layout 370 (PathRecordParser) is not in this build")
+                    text = "Variables" & StringTable.GetString(233995) & "Reports"
+                    count = 160
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(15) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Input (0 ratios, 1 values, 2 sums)", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Appraised value", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Sale price", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(16) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Ratio variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(13) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Appraised values to sum", "", 0, 2, 400, 0, 0, "", 0, 0)
+                        lines(14) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Sale prices to sum", "", 0, 2, 400, 0, 0, "", 0, 0)
+                        lines(12) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Group variables", "", 0, 2, 400, 0, 0, "", 0, 0)
+                        lines(5) = .BuildCheckBox("Ratios in percent", 0, 0, 0, "", 0, 0)
+                        lines(127) = .BuildCheckBox("Exclude ratios below", 0, 0, 0, "", 0, 0)
+                        lines(9) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Lowest ratio", "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(128) = .BuildCheckBox("Exclude ratios above", 0, 0, 0, "", 0, 0)
+                        lines(10) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Highest ratio", "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(7) = .BuildCheckBox("Exclude outliers", 0, 0, 0, "", 0, 0)
+                        lines(8) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Quartile fence multiplier", "1.5", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        .Push(130, 110)
+                        lines(21) = .BuildCheckBox("Study summary", 1, 0, 0, "", 0, 0)
+                        lines(23) = .BuildCheckBox("Excluded sales", 1, 0, 0, "", 0, 0)
+                        lines(25) = .BuildCheckBox("Sales list", 0, 0, 0, "", 0, 0)
+                        lines(27) = .BuildCheckBox("Ratio statistics", 1, 0, 0, "", 0, 0)
+                        lines(132) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Within percent of median", "10", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(134) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Trimmed percent", "10", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(31) = .BuildCheckBox("Value statistics", 1, 0, 0, "", 0, 0)
+                        lines(32) = .BuildCheckBox("Confidence limits", 1, 0, 0, "", 0, 0)
+                        lines(33) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Confidence (%)", "95", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(35) = .BuildCheckBox("Skewness and kurtosis", 0, 0, 0, "", 0, 0)
+                        lines(36) = .BuildCheckBox("Flag them at 0.10", 0, 0, 0, "", 0, 0)
+                        lines(66) = .BuildCheckBox("Normality tests", 0, 0, 0, "", 0, 0)
+                        lines(67) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Normality alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(68) = .BuildCheckBox("Equal variance tests", 0, 0, 0, "", 0, 0)
+                        lines(69) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Variance alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(70) = .BuildCheckBox("Tests across groups", 0, 0, 0, "", 0, 0)
+                        lines(71) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Groups alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(28) = .BuildCheckBox("Price-related bias", 1, 0, 0, "", 0, 0)
+                        lines(154) = .BuildCheckBox("Spearman test of bias", 0, 0, 0, "", 0, 0)
+                        lines(29) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Bias confidence (%)", "95", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(30) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Bias alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(76) = .BuildCheckBox("Ratio on sale price", 0, 0, 0, "", 0, 0)
+                        lines(77) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Sale price alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(141) = .BuildCheckBox("Ratio on appraised value", 0, 0, 0, "", 0, 0)
+                        lines(142) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Appraised value alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(147) = .BuildCheckBox("Ratio on value proxy", 0, 0, 0, "", 0, 0)
+                        lines(148) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Value proxy alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(26) = .BuildCheckBox("Notes", 1, 0, 0, "", 0, 0)
+                    End With
                 Case 371
-                    Throw New NotImplementedException("layout 371 (PathRecordParser) is not in this build")
+                    text = "Variables" & StringTable.GetString(233995) & "Similarity" & StringTable.GetString(233995) & "Adjustments" & StringTable.GetString(233995) & "Reports"
+                    count = 479
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(130) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Subject by (0 variable, 2 rows)", "2", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Subject variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(131) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Subject rows", "1 TO 1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(23) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Sale price", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        For k As Integer = 1 To 9
+                            lines(2 * k) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Filter variable " & k, "", 0, 400, 0, 0, "", 0, 0, 0)
+                            lines(2 * k + 1) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Filter values " & k, "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        Next
+                        .Push(130, 110)
+                        For k As Integer = 1 To 17
+                            lines(23 + 2 * k) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Similarity variable " & k, "", 0, 400, 0, 0, "", 0, 0, 0)
+                            lines(24 + 2 * k) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Weight " & k, "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        Next
+                        .Push(130, 110)
+                        For k As Integer = 1 To 40
+                            lines(199 + 2 * k) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Adjusted variable " & k, "", 0, 400, 0, 0, "", 0, 0, 0)
+                            lines(200 + 2 * k) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Adjustment a unit " & k, "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        Next
+                        .Push(130, 110)
+                        lines(97) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Value (0 nearest, 1 least adjusted, 2 mean, 3 weighted)", "2", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(314) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Weighting distance", "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(83) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Comparables listed", "5", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(86) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Comparables valued", "3", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(84) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Comparables in grids", "3", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(91) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Distance decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(89) = .BuildCheckBox("Summary", 1, 0, 0, "", 0, 0)
+                        lines(301) = .BuildCheckBox("Data rows", 0, 0, 0, "", 0, 0)
+                        lines(87) = .BuildCheckBox("Comparables", 1, 0, 0, "", 0, 0)
+                        lines(302) = .BuildCheckBox("Comparable details", 0, 0, 0, "", 0, 0)
+                        lines(88) = .BuildCheckBox("Adjustment grid", 1, 0, 0, "", 0, 0)
+                    End With
                 Case 372
-                    Throw New NotImplementedException("layout 372 (PathRecordParser) is not in this build")
+                    text = "Model" & StringTable.GetString(233995) & "Search" & StringTable.GetString(233995) & "Reports"
+                    count = 437
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Value variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        For k As Integer = 0 To 85
+                            lines(2 + 4 * k) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Term " & k + 1 & " group", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                            lines(3 + 4 * k) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Term " & k + 1 & " variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                            lines(4 + 4 * k) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Term " & k + 1 & " type (0 b x, 1 b by category, 2 x^b)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                            lines(5 + 4 * k) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Term " & k + 1 & " lower, start, upper", "0 1 10", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        Next
+                        For k As Integer = 0 To 14
+                            lines(386 + k) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Group " & k & " name", "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        Next
+                        .Push(130, 110)
+                        lines(346) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Search width", "0.1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(347) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Width factor", "0.5", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(348) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Smallest width", "0.00000001", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(349) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Largest change (%)", "0.001", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(350) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Evaluations", "100000", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(409) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Criterion (1-7)", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(412) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Criterion percent", "5", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(369) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Annealing stages", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(403) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Restarts", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(404) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Cycles", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(405) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Cooling factor", "0.5", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(406) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Start step", "0.000001", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(407) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "End step", "0.0000001", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(410) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Stop at error (criteria 1-4)", "0.0001", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(411) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Stop at error (criteria 5-7)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(381) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Random seed", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        .Push(130, 110)
+                        lines(353) = .BuildCheckBox("Full precision", 1, 0, 0, "", 0, 0)
+                        lines(352) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Coefficient decimals", "6", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(354) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Value decimals", "6", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(437) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Error decimals", "6", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(365) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Mark errors above (%)", "5", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(355) = .BuildCheckBox("Summary", 1, 0, 0, "", 0, 0)
+                        lines(356) = .BuildCheckBox("Data rows", 1, 0, 0, "", 0, 0)
+                        lines(357) = .BuildCheckBox("Search steps", 1, 0, 0, "", 0, 0)
+                        lines(358) = .BuildCheckBox("Coefficients", 1, 0, 0, "", 0, 0)
+                        lines(435) = .BuildCheckBox("Terms", 0, 0, 0, "", 0, 0)
+                        lines(436) = .BuildCheckBox("Errors", 0, 0, 0, "", 0, 0)
+                        lines(359) = .BuildCheckBox("Error summary", 1, 0, 0, "", 0, 0)
+                        lines(361) = .BuildCheckBox("Group values", 1, 0, 0, "", 0, 0)
+                        lines(382) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVarOutput_49, "Store second part in", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(383) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVarOutput_49, "Store first part in", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(384) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVarOutput_49, "Store share of second part in", "", 0, 400, 0, 0, "", 0, 0, 0)
+                    End With
                 Case 373
                     Throw New NotImplementedException("layout 373 (PathRecordParser) is not in this build")
                 Case 374

@@ -92,8 +92,16 @@ Public Class MoreBuilderJobTests
         Dim settings = ReportRun.Cells(1, "3", 2, 0, 3, "1", 4, 2, 5, "0 1 2", 6, 0, 7, "2", 8, 0, 9, "0 1 10",
             346, 0.1, 347, 0.5, 348, 0.00000001, 349, 0.001, 350, 100000, 369, 1, 403, 1, 404, 1, 405, 0.5, 406, 0.000001, 407, 0.0000001,
             409, 1, 410, 0.0001, 412, 5, 381, 1, 352, 6, 354, 6, 353, 1, 355, 1, 356, 1, 357, 1, 358, 1, 359, 1, 361, 1, 437, 6)
-        For Each run As Action(Of FENBEFEN.PanelFrm) In {Sub(panel) Call New ScatterReportBuilder().BuildReport(171, settings, panel), Sub(panel) Call New ReportBuilder25().RunEstimation(372, settings, panel)}
-            Dim report = ReportRun.Report(rows, run)
+        ' 372 from its menu item: the value and the two terms typed, the rest as its panel starts.
+        Dim twin As Func(Of String) = Function() MultivariateTests.RunFromNavigator(rows, Function(n) n.P_372_HybridMdl1b, 372,
+            Sub(p)
+                p.Textbox1(1).Text = "3"
+                p.Textbox1(3).Text = "1"
+                p.Textbox1(4).Text = "2"
+                p.Textbox1(5).Text = "0 1 2"
+                p.Textbox1(7).Text = "2"
+            End Sub)
+        For Each report As String In {ReportRun.Report(rows, Sub(panel) Call New ScatterReportBuilder().BuildReport(171, settings, panel)), twin()}
             ReportRun.AssertShows(report, 0.5, 0.000001)
             ReportRun.AssertShows(report, 8.485281, 0.000001)
             ReportRun.AssertShows(report, 6.11475, 0.000001)

@@ -58,12 +58,16 @@ Public Class RegressionBuilderTests
     <Fact>
     Public Sub ComparableSalesAdjustTheNearestSales()
         Dim rows()() As String = {({"", "1500"}), ({"100000", "1450"}), ({"120000", "1600"}), ({"95000", "1300"}), ({"130000", "1750"})}
-        ' Subject by row range (130, 131), price column 1 (23), column 2 both the similarity
-        ' variable of weight 1 (25, 26) and the adjustment of 50 a unit (201, 202); three sales
-        ' kept (83, 84, 86), valued by their mean (97), distances to 4 decimals (91), the summary
-        ' and the adjustment grid (89, 88).
-        Dim settings = ReportRun.Cells(130, 2, 131, "1 TO 1", 23, "1", 25, "2", 26, "1", 201, "2", 202, "50", 83, 3, 84, 3, 86, 3, 97, 2, 91, 4, 89, 1, 88, 1)
-        Dim report = ReportRun.Report(rows, Sub(panel) Call New ReportBuilder21().PopulateReport(371, settings, panel))
+        ' Price column 1, column 2 both the similarity variable (the panel's weight 1) and the
+        ' adjustment of 50 a unit; as the panel starts, the subject in row 1, three sales valued by
+        ' their mean, distances to 4 decimals, the summary and the adjustment grid.
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_371_CompSales1b, 371,
+            Sub(p)
+                p.Textbox1(23).Text = "1"
+                p.Textbox1(25).Text = "2"
+                p.Textbox1(201).Text = "2"
+                p.Textbox1(202).Text = "50"
+            End Sub)
         ReportRun.AssertShows(report, 0.2582, 0.00005)
         ReportRun.AssertShows(report, 1.0328, 0.00005)
         ReportRun.AssertShows(report, 102500, 0.5)
