@@ -6,7 +6,34 @@ Namespace Reporting
         Public Sub Parse(ByRef recordType As Integer, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
             Select Case recordType
                 Case 390
-                    Throw New NotImplementedException("layout 390 (GroupEndRecordParser) is not in this build")
+                    text = "Variables" & StringTable.GetString(233995) & "Reports"
+                    count = 190
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Response variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(62) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Response reference value", "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(3) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Numeric X variables", "", 0, 2, 400, 0, 0, "", 0, 0)
+                        lines(21) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Categorical X variables", "", 0, 2, 400, 0, 0, "", 0, 0)
+                        lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Frequency variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(6) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Fit rows variable (1 fit)", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(126) = .BuildCheckBox("No intercept", 0, 0, 0, "", 0, 0)
+                        lines(8) = .BuildCheckBox("Select terms", 0, 0, 0, "", 0, 0)
+                        lines(4) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Selection method (0-3)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(125) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Most terms", "5", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(19) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Confidence (%)", "95", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        .Push(130, 110)
+                        lines(36) = .BuildCheckBox("Run summary", 1, 0, 0, "", 0, 0)
+                        lines(37) = .BuildCheckBox("Response analysis", 1, 0, 0, "", 0, 0)
+                        lines(12) = .BuildCheckBox("Selection summary", 1, 0, 0, "", 0, 0)
+                        lines(127) = .BuildCheckBox("Selection detail", 0, 0, 0, "", 0, 0)
+                        lines(38) = .BuildCheckBox("Coefficients", 1, 0, 0, "", 0, 0)
+                        lines(168) = .BuildCheckBox("Further coefficient tables", 0, 0, 0, "", 0, 0)
+                        lines(187) = .BuildCheckBox("Coefficient labels", 0, 0, 0, "", 0, 0)
+                        lines(188) = .BuildCheckBox("Model equation", 0, 0, 0, "", 0, 0)
+                        lines(20) = .BuildCheckBox("Classification table", 1, 0, 0, "", 0, 0)
+                        lines(166) = .BuildCheckBox("Validation classification table", 0, 0, 0, "", 0, 0)
+                    End With
                 Case 391
                     Throw New NotImplementedException("layout 391 (GroupEndRecordParser) is not in this build")
                 Case 392

@@ -20,9 +20,56 @@ Namespace Reporting
                 Case 306
                     Throw New NotImplementedException("layout 306 (MetaRecordParser) is not in this build")
                 Case 307
-                    Throw New NotImplementedException("layout 307 (MetaRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 71
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(14) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Data (0 two variables, 1 paired sets, 2 repeated)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(16) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "First method", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(17) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Second method", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(2) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "First method columns", "", 0, 2, 400, 0, 0, "", 0, 0)
+                        lines(3) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Second method columns", "", 0, 2, 400, 0, 0, "", 0, 0)
+                        lines(18) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Subject variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(26) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "First method (repeated)", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(27) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Second method (repeated)", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(53) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Confidence (%)", "95", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(51) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Limits multiplier", "1.96", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(41) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(32) = .BuildCheckBox("Plots", 0, 0, 0, "", 0, 0)
+                        lines(60) = .BlandAltmanCommand(FENBEFEN.Enums._PlotSubType.OneGroup, 61, lines)
+                        lines(67) = .ScatterPlotCommand(FENBEFEN.Enums._PlotSubType.DiagonalLine, 68, lines)
+                        lines(70) = .ScatterPlotCommand(FENBEFEN.Enums._PlotSubType.OneGroup, 71, lines)
+                        lines(66) = .BuildCheckBox("Subject plot", 0, 0, 0, "", 0, 0)
+                    End With
                 Case 308
-                    Throw New NotImplementedException("layout 308 (MetaRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 129
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Y variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(1) = .BuildCheckBox("Y replicates in columns", 0, 0, 0, "", 0, 0)
+                        lines(2) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Y replicate columns", "", 0, 2, 400, 0, 0, "", 0, 0)
+                        lines(13) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "X variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(11) = .BuildCheckBox("X replicates in columns", 0, 0, 0, "", 0, 0)
+                        lines(12) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "X replicate columns", "", 0, 2, 400, 0, 0, "", 0, 0)
+                        lines(20) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(4) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Y error as (0 SD, 1 variance, 2 ratio)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(5) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Y error SD", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(6) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Y error variance", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(7) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Y error variance ratio", "0.5", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(14) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "X error as (0 SD, 1 variance, 2 ratio)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(15) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "X error SD", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(16) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "X error variance", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(17) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "X error variance ratio", "0.5", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(30) = .BuildCheckBox("Orthogonal regression", 0, 0, 0, "", 0, 0)
+                        lines(34) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Iterations", "100", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(35) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Convergence", "0.000001", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(43) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Confidence (%)", "95", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(45) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(49) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Predict at X values", "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                    End With
                 Case 309
                     Throw New NotImplementedException("layout 309 (MetaRecordParser) is not in this build")
             End Select

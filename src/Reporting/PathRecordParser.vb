@@ -146,17 +146,90 @@ Namespace Reporting
                 Case 373
                     Throw New NotImplementedException("layout 373 (PathRecordParser) is not in this build")
                 Case 374
-                    Throw New NotImplementedException("layout 374 (PathRecordParser) is not in this build")
+                    text = "Variables" & StringTable.GetString(233995) & "Plots"
+                    count = 180
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Y variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "X variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Frequency variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(4) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Weight variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(5) = .BuildCheckBox("No intercept", 0, 0, 0, "", 0, 0)
+                        lines(165) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Confidence (%)", "95", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        .Push(130, 110)
+                        lines(41) = .BuildCheckBox("Y on X with the line", 0, 0, 0, "", 0, 0)
+                        lines(71) = .ScatterPlotCommand(FENBEFEN.Enums._PlotSubType.OneGroupTrendLine, 72, lines)
+                        lines(42) = .BuildCheckBox("Residuals on X", 0, 0, 0, "", 0, 0)
+                        lines(75) = .ScatterPlotCommand(FENBEFEN.Enums._PlotSubType.ResidvsX, 76, lines)
+                        lines(43) = .BuildCheckBox("Absolute residuals on X", 0, 0, 0, "", 0, 0)
+                        lines(64) = .ScatterPlotCommand(FENBEFEN.Enums._PlotSubType.AbsResidvsX, 65, lines)
+                        lines(44) = .BuildCheckBox("Studentized residuals on X", 0, 0, 0, "", 0, 0)
+                        lines(68) = .ScatterPlotCommand(FENBEFEN.Enums._PlotSubType.RStudentvsX, 69, lines)
+                        lines(45) = .BuildCheckBox("Residuals by row", 0, 0, 0, "", 0, 0)
+                        lines(114) = .ScatterPlotCommand(FENBEFEN.Enums._PlotSubType.ResidvsRow, 115, lines)
+                        lines(46) = .BuildCheckBox("Serial correlation", 0, 0, 0, "", 0, 0)
+                        lines(118) = .ScatterPlotCommand(FENBEFEN.Enums._PlotSubType.SerialCorr, 119, lines)
+                        lines(47) = .BuildCheckBox("Residual histogram", 0, 0, 0, "", 0, 0)
+                        lines(122) = .HistogramCommand(FENBEFEN.Enums._HistoPlotSubType.Regular, 123, lines)
+                    End With
                 Case 375
                     Throw New NotImplementedException("layout 375 (PathRecordParser) is not in this build")
                 Case 376
                     Throw New NotImplementedException("layout 376 (PathRecordParser) is not in this build")
                 Case 377
-                    Throw New NotImplementedException("layout 377 (PathRecordParser) is not in this build")
+                    text = "Variables" & StringTable.GetString(233995) & "Reports"
+                    count = 145
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Condition variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(77) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Positive condition values", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(3) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Criterion variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(5) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(6) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Frequency variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(71) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Confidence (%)", "95", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(84) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Lowest false positive rate", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(85) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Highest false positive rate", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        .Push(130, 110)
+                        lines(110) = .BuildCheckBox("Descriptive statistics", 1, 0, 0, "", 0, 0)
+                        lines(111) = .BuildCheckBox("Area under the curve", 1, 0, 0, "", 0, 0)
+                        lines(112) = .BuildCheckBox("Binormal fit", 0, 0, 0, "", 0, 0)
+                        lines(113) = .BuildCheckBox("Partial area", 0, 0, 0, "", 0, 0)
+                        lines(114) = .BuildCheckBox("Counts and rates", 0, 0, 0, "", 0, 0)
+                        lines(115) = .BuildCheckBox("Rate limits", 0, 0, 0, "", 0, 0)
+                        lines(116) = .BuildCheckBox("Likelihood ratios", 0, 0, 0, "", 0, 0)
+                        lines(117) = .BuildCheckBox("Predictive values", 0, 0, 0, "", 0, 0)
+                        lines(9) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Prevalence", "0.1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(119) = .BuildCheckBox("Youden index", 0, 0, 0, "", 0, 0)
+                        lines(120) = .BuildCheckBox("Counts at each cutoff", 0, 0, 0, "", 0, 0)
+                        lines(122) = .BuildCheckBox("Diagnostic odds ratio", 0, 0, 0, "", 0, 0)
+                        lines(123) = .BuildCheckBox("Accuracy", 0, 0, 0, "", 0, 0)
+                        lines(135) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Accuracy prevalence", "0.1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(124) = .BuildCheckBox("Cost slopes", 0, 0, 0, "", 0, 0)
+                        lines(125) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Cost prevalence", "0.1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(126) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Cost ratio 1", "0.5", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(127) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Cost ratio 2", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(128) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Cost ratio 3", "2", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(129) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Cost ratio 4", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(118) = .BuildCheckBox("Cost ratios from the list", 0, 0, 0, "", 0, 0)
+                        lines(11) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Cost ratio list", "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(136) = .BuildCheckBox("Cutoffs of least cost", 0, 0, 0, "", 0, 0)
+                        lines(19) = .BuildCheckBox("Cutoffs by sensitivity", 0, 0, 0, "", 0, 0)
+                        lines(131) = .BuildCheckBox("Cutoffs by specificity", 0, 0, 0, "", 0, 0)
+                        lines(139) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Least sensitivity or specificity", "0.9", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(16) = .BuildCheckBox("Plots", 0, 0, 0, "", 0, 0)
+                    End With
                 Case 378
-                    Throw New NotImplementedException("layout 378 (PathRecordParser) is not in this build")
+                    Parse(377, text, count, lines, calculator)
+                    count = 164
+                    ReDim Preserve lines(count)
+                    lines(72) = calculator.BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Test alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                 Case 379
-                    Throw New NotImplementedException("layout 379 (PathRecordParser) is not in this build")
+                    Parse(377, text, count, lines, calculator)
+                    count = 164
+                    ReDim Preserve lines(count)
+                    lines(72) = calculator.BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Test alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
             End Select
         End Sub
     End Module

@@ -43,7 +43,23 @@ Namespace Reporting
                 Case 317
                     Throw New NotImplementedException("layout 317 (ScriptRecordParser) is not in this build")
                 Case 318
-                    Throw New NotImplementedException("layout 318 (ScriptRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 129
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Y variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Time variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(41) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Periods", "24", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(40) = .BuildCheckBox("Linear trend", 0, 0, 0, "", 0, 0)
+                        lines(4) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Confidence (%)", "95", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(45) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Predict at X values", "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(46) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Lambda", "0.01", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(47) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Lambda down factor", "0.1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(48) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Lambda up factor", "10", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(50) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Iterations", "100", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(55) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Points of the fitted curve", "100", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                    End With
                 Case 319
                     Throw New NotImplementedException("layout 319 (ScriptRecordParser) is not in this build")
             End Select
