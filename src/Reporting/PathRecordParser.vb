@@ -144,7 +144,9 @@ Namespace Reporting
                         lines(384) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVarOutput_49, "Store share of second part in", "", 0, 400, 0, 0, "", 0, 0, 0)
                     End With
                 Case 373
-                    Throw New NotImplementedException("layout 373 (PathRecordParser) is not in this build")
+                    ' The multiple regressions 157-159 and 373 (ReportBuilder5) read one cell set, laid out
+                    ' once, as procedure 382's panel.
+                    SummaryRecordParser.Parse(157, text, count, lines, calculator)
                 Case 374
                     text = "Variables" & StringTable.GetString(233995) & "Plots"
                     count = 180
