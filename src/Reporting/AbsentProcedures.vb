@@ -236,13 +236,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedures 74, 76, 79, 82, 88, 110, 111, 112, 113, 114, 115, 116, 117, 176, 391, 392.</summary>
-    Friend NotInheritable Class AnovaReport
-        Friend Sub RunAnalysis(ByVal formType As FENBEFEN.Enums._FormType, ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (AnovaReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 75.</summary>
     Friend NotInheritable Class ContourPlotter
         Friend Sub PlotContour(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

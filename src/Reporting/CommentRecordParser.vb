@@ -16,7 +16,7 @@ Namespace Reporting
                 Case 175
                     Throw New NotImplementedException("layout 175 (CommentRecordParser) is not in this build")
                 Case 176
-                    Throw New NotImplementedException("layout 176 (CommentRecordParser) is not in this build")
+                    PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonHistogram1_81, False, False, text, count, lines, calculator)
                 Case 177
                     Throw New NotImplementedException("layout 177 (CommentRecordParser) is not in this build")
                 Case 178

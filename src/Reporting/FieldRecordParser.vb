@@ -6,19 +6,19 @@ Namespace Reporting
         Public Sub Parse(ByRef recordType As Integer, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
             Select Case recordType
                 Case 111
-                    Throw New NotImplementedException("layout 111 (FieldRecordParser) is not in this build")
+                    PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonErrorBarPlot2_68, True, False, text, count, lines, calculator)
                 Case 112
-                    Throw New NotImplementedException("layout 112 (FieldRecordParser) is not in this build")
+                    PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonDotPlot2_66, True, False, text, count, lines, calculator)
                 Case 113
-                    Throw New NotImplementedException("layout 113 (FieldRecordParser) is not in this build")
+                    PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonPercentilePlot2_70, True, False, text, count, lines, calculator)
                 Case 114
-                    Throw New NotImplementedException("layout 114 (FieldRecordParser) is not in this build")
+                    PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonDensityPlot2_64, True, False, text, count, lines, calculator)
                 Case 115
-                    Throw New NotImplementedException("layout 115 (FieldRecordParser) is not in this build")
+                    PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonHistogram2_82, True, False, text, count, lines, calculator)
                 Case 116
-                    Throw New NotImplementedException("layout 116 (FieldRecordParser) is not in this build")
+                    PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonComboPlot1_95, False, False, text, count, lines, calculator)
                 Case 117
-                    Throw New NotImplementedException("layout 117 (FieldRecordParser) is not in this build")
+                    PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonComboPlot2_96, True, False, text, count, lines, calculator)
                 Case 118
                     Throw New NotImplementedException("layout 118 (FieldRecordParser) is not in this build")
                 Case 119

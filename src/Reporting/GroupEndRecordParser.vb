@@ -8,9 +8,9 @@ Namespace Reporting
                 Case 390
                     Throw New NotImplementedException("layout 390 (GroupEndRecordParser) is not in this build")
                 Case 391
-                    Throw New NotImplementedException("layout 391 (GroupEndRecordParser) is not in this build")
+                    PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonErrorBarPlot1_67, False, True, text, count, lines, calculator)
                 Case 392
-                    Throw New NotImplementedException("layout 392 (GroupEndRecordParser) is not in this build")
+                    PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonErrorBarPlot2_68, True, True, text, count, lines, calculator)
                 Case 395
                     Throw New NotImplementedException("layout 395 (GroupEndRecordParser) is not in this build")
                 Case 396

@@ -8,22 +8,22 @@ Namespace Reporting
                 Case 72
                     Throw New NotImplementedException("layout 72 (GroupRecordParser) is not in this build")
                 Case 74
-                    Throw New NotImplementedException("layout 74 (GroupRecordParser) is not in this build")
+                    PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonBoxPlot1_61, False, False, text, count, lines, calculator)
                 Case 75
                     Throw New NotImplementedException("layout 75 (GroupRecordParser) is not in this build")
                 Case 76
-                    Throw New NotImplementedException("layout 76 (GroupRecordParser) is not in this build")
+                    PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonDotPlot1_65, False, False, text, count, lines, calculator)
                 Case 78
                     Throw New NotImplementedException("layout 78 (GroupRecordParser) is not in this build")
                 Case 79
-                    Throw New NotImplementedException("layout 79 (GroupRecordParser) is not in this build")
+                    PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonPercentilePlot1_69, False, False, text, count, lines, calculator)
             End Select
         End Sub
 
         Public Sub FillLayout(ByRef recordType As Integer, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
             Select Case recordType
                 Case 110
-                    Throw New NotImplementedException("layout 110 (GroupRecordParser) is not in this build")
+                    PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonBoxPlot2_62, True, False, text, count, lines, calculator)
             End Select
         End Sub
     End Module

@@ -8,7 +8,7 @@ Namespace Reporting
                 Case 81
                     Throw New NotImplementedException("layout 81 (ValueRecordParser) is not in this build")
                 Case 82
-                    Throw New NotImplementedException("layout 82 (ValueRecordParser) is not in this build")
+                    PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonDensityPlot1_63, False, False, text, count, lines, calculator)
                 Case 83
                     Throw New NotImplementedException("layout 83 (ValueRecordParser) is not in this build")
                 Case 84
@@ -20,7 +20,7 @@ Namespace Reporting
                 Case 87
                     Throw New NotImplementedException("layout 87 (ValueRecordParser) is not in this build")
                 Case 88
-                    Throw New NotImplementedException("layout 88 (ValueRecordParser) is not in this build")
+                    PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonErrorBarPlot1_67, False, False, text, count, lines, calculator)
                 Case 89
                     Throw New NotImplementedException("layout 89 (ValueRecordParser) is not in this build")
                 Case 387

@@ -1,0 +1,73 @@
+Namespace Reporting
+''' <summary>
+''' The groups of a plot procedure's group variable: the values that variable takes in the rows the
+''' filter allows, in ascending order (ColumnWriter's break groups of one variable), and the group
+''' of each row.
+''' </summary>
+Friend NotInheritable Class PlotGroups
+
+    Private _breaks As ReportTypes.BreakParmType
+    Private _factors(1) As Factors.FactorType
+    Private _levels(,) As Object
+
+    ''' <summary>The group variable typed on the panel (none when spec names no variable).</summary>
+    Sub New(ByVal spec As Object)
+        Dim count As Integer
+        Dim found() As Factors.FactorType = Nothing
+        CellWriter.ReadVariables(CStr(If(spec, "")), 0, 0, count, found)
+        _breaks.MaxBreaks = 1
+        If count > 0 Then _factors(1).Varin = found(1).Var.VarNo
+        ColumnWriter.LBreaks(_breaks, _factors, _levels, False, False, 0)
+    End Sub
+
+    ''' <summary>True when the panel names a group variable.</summary>
+    ReadOnly Property Given As Boolean
+        Get
+            Return _breaks.NumVars > 0
+        End Get
+    End Property
+
+    ''' <summary>The number of groups.</summary>
+    ReadOnly Property Count As Integer
+        Get
+            Return _breaks.NumBreaks
+        End Get
+    End Property
+
+    ''' <summary>The group variable's name.</summary>
+    ReadOnly Property Title As String
+        Get
+            Return If(Given, ColumnWriter.FormatFactor(_factors(1), 0, 0), "")
+        End Get
+    End Property
+
+    ''' <summary>The group of a row, 0 where the group variable is missing.</summary>
+    Function GroupOf(ByVal row As Integer) As Integer
+        Return ColumnWriter.GetBreakGroup(row, _breaks, _factors, _levels)
+    End Function
+
+    ''' <summary>The value of a group, as the variable's format shows it.</summary>
+    Function Name(ByVal group As Integer) As String
+        Dim label As Object = Nothing
+        Return CStr(CellWriter.ComputeLabel(_levels(1, group), _factors(1), 0, 0, "", label))
+    End Function
+
+    ''' <summary>The names of groups 1 to Count, from index 1.</summary>
+    Function Names() As String()
+        Dim result(Count) As String
+        For group As Integer = 1 To Count
+            result(group) = Name(group)
+        Next
+        Return result
+    End Function
+
+    ''' <summary>The number in a variable's cell of a row, Nothing when it is missing.</summary>
+    Shared Function ValueAt(ByRef variable As Factors.FactorType, ByVal row As Integer) As Double?
+        variable.Var.Row = row
+        Dim value As Object = CellWriter.GetValue(variable.Var)
+        If variable.Var.IsMissing Then Return Nothing
+        Return CDbl(value)
+    End Function
+
+End Class
+End Namespace

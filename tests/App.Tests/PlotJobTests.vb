@@ -1,0 +1,88 @@
+Imports Reporting
+
+''' <summary>
+''' The plot procedures run from their menu items on typed data: the table of what each plot draws,
+''' against values worked by hand. Box plot quartiles are the order statistics at (n + 1) p.
+''' </summary>
+Public Class PlotJobTests
+
+    ''' <summary>Opens procedure id from its navigator item, types the fields (cell, text, ...) and runs it.</summary>
+    Private Shared Function Run(ByVal id As Integer, ByVal item As String, ByVal rows()() As String, ParamArray fields() As Object) As String
+        Return MultivariateTests.RunFromNavigator(rows, Function(n) CType(n.GetType().GetProperty(item, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).GetValue(n), ToolStripMenuItem), id,
+            Sub(p)
+                For k As Integer = 0 To fields.Length - 1 Step 2
+                    p.Textbox1(CInt(fields(k))).Text = CStr(fields(k + 1))
+                Next
+            End Sub)
+    End Function
+
+    ''' <summary>A line of the report's table: its cells as the report separates them.</summary>
+    Private Shared Function Line(ParamArray cells() As Object) As String
+        Return String.Join(StringTable.GetString(327389), cells)
+    End Function
+
+    ' Group a: 1 to 9 and 30 (quartiles 2.75 and 8.25, inner fence 16.5, so the upper whisker ends
+    ' at 9); group b: 2, 4, 6, 8 (quartiles 2.5 and 7.5).
+    Private Shared ReadOnly OneFactor()() As String = {({"1", "a"}), ({"2", "a"}), ({"3", "a"}), ({"4", "a"}), ({"5", "a"}), ({"6", "a"}), ({"7", "a"}), ({"8", "a"}), ({"9", "a"}), ({"30", "a"}), ({"2", "b"}), ({"4", "b"}), ({"6", "b"}), ({"8", "b"})}
+
+    ' Cells a x: 1, 2, 3 (mean 2, SD 1); a y: 4, 5, 6; b x: 7, 8, 9; b y: 10, 20, 60 (quartiles 10
+    ' and 60 at positions 1 and 3).
+    Private Shared ReadOnly TwoFactors()() As String = {({"1", "a", "x"}), ({"2", "a", "x"}), ({"3", "a", "x"}), ({"4", "a", "y"}), ({"5", "a", "y"}), ({"6", "a", "y"}), ({"7", "b", "x"}), ({"8", "b", "x"}), ({"9", "b", "x"}), ({"10", "b", "y"}), ({"20", "b", "y"}), ({"60", "b", "y"})}
+
+    <Theory>
+    <InlineData(74, "P_074_BoxPlot")>
+    <InlineData(76, "P_076_DotPlot")>
+    <InlineData(79, "P_079_PctPlot")>
+    <InlineData(82, "P_082_DensityPlot")>
+    <InlineData(116, "P_116_CombPlot_1")>
+    <InlineData(176, "P_176_HistogramComp")>
+    Public Sub OneFactorPlotsDrawEachGroupsQuartilesAndWhiskers(ByVal id As Integer, ByVal item As String)
+        Dim report = Run(id, item, OneFactor, 1, "1", 2, "2")
+        Assert.Contains(Line("a", 10, 7.5, 1, 2.75, 5.5, 8.25, 9), report)
+        Assert.Contains(Line("b", 4, 5, 2, 2.5, 5, 7.5, 8), report)
+    End Sub
+
+    <Theory>
+    <InlineData(110, "P_110_BoxPlot2")>
+    <InlineData(112, "P_112_DotPlot2")>
+    <InlineData(113, "P_113_PctPlot2")>
+    <InlineData(114, "P_114_DensityPlot2")>
+    <InlineData(115, "P_115_HistogramComp2")>
+    <InlineData(117, "P_117_CombPlot2_1")>
+    Public Sub TwoFactorPlotsDrawEachCell(ByVal id As Integer, ByVal item As String)
+        Dim report = Run(id, item, TwoFactors, 1, "1", 2, "2", 3, "3")
+        Assert.Contains(Line("a x", 3, 2, 1, 1, 2, 3, 3), report)
+        Assert.Contains(Line("b y", 3, 30, 10, 10, 20, 60, 60), report)
+    End Sub
+
+    ''' <summary>
+    ''' Error bars of 1.96 standard deviations: group b (1, 3, 5, 7) has SD sqrt(20 / 3), so its bar
+    ''' runs 4 -/+ 5.0607; cell a x (SD 1) from 0.04 to 3.96.
+    ''' </summary>
+    <Fact>
+    Public Sub ErrorBarChartsRunNearlyTwoStandardDeviationsAboutTheMean()
+        Dim groups()() As String = {({"2", "a"}), ({"4", "a"}), ({"6", "a"}), ({"1", "b"}), ({"3", "b"}), ({"5", "b"}), ({"7", "b"})}
+        Dim report = Run(88, "P_088_ErrorBarCharts", groups, 1, "1", 2, "2")
+        ReportRun.AssertShows(report, 4 - 1.96 * 2, 0.000001)
+        ReportRun.AssertShows(report, 4 + 1.96 * Math.Sqrt(20 / 3), 0.000001)
+        report = Run(111, "P_111_ErrorBarCharts2", TwoFactors, 1, "1", 2, "2", 3, "3")
+        ReportRun.AssertShows(report, 0.04, 0.000001)
+        ReportRun.AssertShows(report, 3.96, 0.000001)
+    End Sub
+
+    ''' <summary>
+    ''' Error bars of summaries: a row's limits typed (error input 2), or its plus-or-minus (input 1,
+    ''' by two label columns).
+    ''' </summary>
+    <Fact>
+    Public Sub ErrorBarChartsOfSummariesRunToTheLimitsTyped()
+        Dim summaries()() As String = {({"10", "a", "x", "1.5", "7", "13"}), ({"20", "b", "y", "2", "15", "26"})}
+        Dim report = Run(391, "P_391_ErrorBarChartsSum", summaries, 1, "1", 2, "2", 25, "2", 27, "5", 28, "6")
+        Assert.Contains(Line("a", 1, 10, 7, 13), report)
+        Assert.Contains(Line("b", 1, 20, 15, 26), report)
+        report = Run(392, "P_392_ErrorBarCharts2Sum", summaries, 1, "1", 2, "2", 3, "3", 25, "1", 26, "4")
+        Assert.Contains(Line("a x", 1, 10, 8.5, 11.5), report)
+        Assert.Contains(Line("b y", 1, 20, 18, 22), report)
+    End Sub
+
+End Class
