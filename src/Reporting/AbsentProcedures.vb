@@ -271,13 +271,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedures 87, 109, 118, 119.</summary>
-    Friend NotInheritable Class BoxPlotExporter
-        Friend Sub BuildBoxPlot(ByVal formType As FENBEFEN.Enums._FormType, ByVal formOption As ReportWriter4.FormOption, ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (BoxPlotExporter) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 89.</summary>
     Friend NotInheritable Class EquivalenceReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

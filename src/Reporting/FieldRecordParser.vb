@@ -20,9 +20,9 @@ Namespace Reporting
                 Case 117
                     PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonComboPlot2_96, True, False, text, count, lines, calculator)
                 Case 118
-                    Throw New NotImplementedException("layout 118 (FieldRecordParser) is not in this build")
+                    PlotLayouts.BarChartPanel(FENBEFEN.Enums._ButtonType.ButtonBarChart1_71, ReportWriter4.FormOption.Two, "Group variable", text, count, lines, calculator)
                 Case 119
-                    Throw New NotImplementedException("layout 119 (FieldRecordParser) is not in this build")
+                    PlotLayouts.BarChartPanel(FENBEFEN.Enums._ButtonType.ButtonBarChart2_72, ReportWriter4.FormOption.Two, "Row labels", text, count, lines, calculator)
             End Select
         End Sub
     End Module

@@ -36,5 +36,22 @@ Module PlotLayouts
         End With
     End Sub
 
+    ''' <summary>
+    ''' The panel of a bar chart or line plot (BoxPlotExporter), in the cells of the present layout
+    ''' 109: the variables (1), the group or row label variable (2), the chart's button (6, its kind
+    ''' subType: 1 bars, 2 lines) with its check box (7).
+    ''' </summary>
+    Sub BarChartPanel(ByVal chartButton As _ButtonType, ByVal subType As ReportWriter4.FormOption, ByVal groupCaption As String, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
+        text = "Variables"
+        count = 7
+        ReDim lines(count)
+        With calculator
+            .Push(130, 110)
+            lines(1) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400)
+            lines(2) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, groupCaption, "", 0, 200)
+            lines(6) = .BuildButtonCommand(chartButton, 7, lines, subType)
+        End With
+    End Sub
+
 End Module
 End Namespace

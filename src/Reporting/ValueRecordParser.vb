@@ -18,7 +18,7 @@ Namespace Reporting
                 Case 86
                     Throw New NotImplementedException("layout 86 (ValueRecordParser) is not in this build")
                 Case 87
-                    Throw New NotImplementedException("layout 87 (ValueRecordParser) is not in this build")
+                    PlotLayouts.BarChartPanel(FENBEFEN.Enums._ButtonType.ButtonBarChart1_71, ReportWriter4.FormOption.One, "Group variable", text, count, lines, calculator)
                 Case 88
                     PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonErrorBarPlot1_67, False, False, text, count, lines, calculator)
                 Case 89

@@ -85,4 +85,29 @@ Public Class PlotJobTests
         Assert.Contains(Line("b y", 1, 20, 18, 22), report)
     End Sub
 
+    ''' <summary>
+    ''' Bars (87) and lines (118) of group means: a (2, 4, 6) mean 4, SD 2, SE 2 / sqrt(3); b (1, 3,
+    ''' 5, 7) mean 4, SD sqrt(20 / 3).
+    ''' </summary>
+    <Theory>
+    <InlineData(87, "P_087_BarChart")>
+    <InlineData(118, "P_118_LinePlot")>
+    Public Sub ChartsOfGroupMeans(ByVal id As Integer, ByVal item As String)
+        Dim groups()() As String = {({"2", "a"}), ({"4", "a"}), ({"6", "a"}), ({"1", "b"}), ({"3", "b"}), ({"5", "b"}), ({"7", "b"})}
+        Dim report = Run(id, item, groups, 1, "1", 2, "2")
+        Assert.Contains(Line("a", "C1", 3, 4, 2, 2 / Math.Sqrt(3)), report)
+        Assert.Contains(Line("b", "C1", 4, 4, Math.Sqrt(20 / 3), Math.Sqrt(20 / 3) / 2), report)
+    End Sub
+
+    ''' <summary>Bars (109) and lines (119) of the values typed, a category a row named by its label.</summary>
+    <Theory>
+    <InlineData(109, "P_109_BarChart2")>
+    <InlineData(119, "P_119_LinePlot2")>
+    Public Sub ChartsOfTypedValues(ByVal id As Integer, ByVal item As String)
+        Dim rows()() As String = {({"north", "12", "3.5"}), ({"south", "7", "9"})}
+        Dim report = Run(id, item, rows, 1, "2 3", 2, "1")
+        Assert.Contains(Line("north", "C2", 12), report)
+        Assert.Contains(Line("south", "C3", 9), report)
+    End Sub
+
 End Class
