@@ -243,13 +243,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 78.</summary>
-    Friend NotInheritable Class TrendTestReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (TrendTestReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 81.</summary>
     Friend NotInheritable Class RankReportWriter
         Friend Sub WriteReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -268,13 +261,6 @@ Namespace Reporting
     Friend NotInheritable Class ReportBuilder3
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder3) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 89.</summary>
-    Friend NotInheritable Class EquivalenceReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (EquivalenceReport) is not in this build")
         End Sub
     End Class
 

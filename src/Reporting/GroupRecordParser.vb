@@ -14,7 +14,13 @@ Namespace Reporting
                 Case 76
                     PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonDotPlot1_65, False, False, text, count, lines, calculator)
                 Case 78
-                    Throw New NotImplementedException("layout 78 (GroupRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 4
+                    ReDim lines(count)
+                    calculator.Push(130, 110)
+                    lines(1) = calculator.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400)
+                    lines(2) = calculator.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group variable", "", 0, 200)
+                    lines(3) = calculator.HistogramCommand(FENBEFEN.Enums._HistoPlotSubType.Regular, 4, lines)
                 Case 79
                     PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonPercentilePlot1_69, False, False, text, count, lines, calculator)
             End Select

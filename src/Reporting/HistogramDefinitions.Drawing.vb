@@ -26,11 +26,8 @@ Partial Module HistogramDefinitions
             If data(row).X <> Missing Then values.Add(data(row).X)
         Next
         If values.Count = 0 Then Exit Sub
-        Dim edges() As Double = BinEdges(values.Min(), values.Max(), CInt(Math.Ceiling(Math.Log(values.Count, 2) + 1)), 0)
-        Dim counts(edges.Length - 1) As Integer
-        For Each value As Double In values
-            counts(BinOf(value, edges)) += 1
-        Next
+        Dim edges() As Double = Nothing
+        Dim counts() As Integer = BinCounts(values, edges)
         Dim lines As List(Of Double) = PlotWriter2.ParseValues(sp.XGridValues)
         Dim xMin As Double = If(lines.Count > 0, Math.Min(edges(0), lines.First()), edges(0))
         Dim xMax As Double = If(lines.Count > 0, Math.Max(edges(edges.Length - 1), lines.Last()), edges(edges.Length - 1))
@@ -60,6 +57,19 @@ Partial Module HistogramDefinitions
             End Using
         End Using
     End Sub
+
+    ''' <summary>
+    ''' The bins of the histogram of values (at least one): bins of a rounded width, about 1 + log2(n)
+    ''' of them, from edges(b - 1) to edges(b); counts(b) is the number of values in bin b.
+    ''' </summary>
+    Function BinCounts(ByVal values As List(Of Double), ByRef edges() As Double) As Integer()
+        edges = BinEdges(values.Min(), values.Max(), CInt(Math.Ceiling(Math.Log(values.Count, 2) + 1)), 0)
+        Dim counts(edges.Length - 1) As Integer
+        For Each value As Double In values
+            counts(BinOf(value, edges)) += 1
+        Next
+        Return counts
+    End Function
 
     ''' <summary>
     ''' The edges of bins covering low to high, edges(0) to edges(count): of the given width, or

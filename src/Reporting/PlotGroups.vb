@@ -69,5 +69,23 @@ Friend NotInheritable Class PlotGroups
         Return CDbl(value)
     End Function
 
+    ''' <summary>
+    ''' The size of each group (from index 1): the number of its rows, or the sum of their counts
+    ''' when countSpec names a count variable (rows missing a count left out).
+    ''' </summary>
+    Shared Function CategoryCounts(ByVal groups As PlotGroups, ByVal countSpec As Object) As Double()
+        Dim count As Integer
+        Dim counts() As Factors.FactorType = Nothing
+        CellWriter.ReadVariables(CStr(If(countSpec, "")), 0, 0, count, counts)
+        Dim sizes(groups.Count) As Double
+        For row As Integer = 1 To CellWriter.GetCount()
+            If Not FilterEngine.IsRowAllowed(row) Then Continue For
+            Dim group As Integer = groups.GroupOf(row)
+            Dim size As Double? = If(count > 0, ValueAt(counts(1), row), 1)
+            If group > 0 AndAlso size IsNot Nothing Then sizes(group) += size.Value
+        Next
+        Return sizes
+    End Function
+
 End Class
 End Namespace

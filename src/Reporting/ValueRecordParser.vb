@@ -22,7 +22,13 @@ Namespace Reporting
                 Case 88
                     PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonErrorBarPlot1_67, False, False, text, count, lines, calculator)
                 Case 89
-                    Throw New NotImplementedException("layout 89 (ValueRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 4
+                    ReDim lines(count)
+                    calculator.Push(130, 110)
+                    lines(1) = calculator.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Categories", "", 0, 200)
+                    lines(2) = calculator.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Counts", "", 0, 200)
+                    lines(3) = calculator.BuildButtonCommand(FENBEFEN.Enums._ButtonType.ButtonPieChart_77, 4, lines)
                 Case 387
                     Throw New NotImplementedException("layout 387 (ValueRecordParser) is not in this build")
                 Case 388

@@ -110,4 +110,27 @@ Public Class PlotJobTests
         Assert.Contains(Line("south", "C3", 9), report)
     End Sub
 
+    ''' <summary>
+    ''' Histogram (78) of 11 to 19 and 25: about 1 + log2(10) bins of the width 14 / 5 rounds up to,
+    ''' 5, from 10: 10 to 15 holds four values, 15 to 20 five, 25 to 30 one.
+    ''' </summary>
+    <Fact>
+    Public Sub HistogramCountsTheValuesOfEachBin()
+        Dim rows()() As String = {({"11"}), ({"12"}), ({"13"}), ({"14"}), ({"15"}), ({"16"}), ({"17"}), ({"18"}), ({"19"}), ({"25"})}
+        Dim report = Run(78, "P_078_Histogram", rows, 1, "1")
+        Assert.Contains(Line(10, 15, 4, 40), report)
+        Assert.Contains(Line(15, 20, 5, 50), report)
+        Assert.Contains(Line(25, 30, 1, 10), report)
+    End Sub
+
+    ''' <summary>Pie chart (89): slices of the counts of a (3 + 2), b (1) and c (4) of 10.</summary>
+    <Fact>
+    Public Sub PieChartSlicesAreTheCategoriesCounts()
+        Dim rows()() As String = {({"a", "3"}), ({"b", "1"}), ({"a", "2"}), ({"c", "4"})}
+        Dim report = Run(89, "P_089_PieChart_1", rows, 1, "1", 2, "2")
+        Assert.Contains(Line("a", 5, 50), report)
+        Assert.Contains(Line("b", 1, 10), report)
+        Assert.Contains(Line("c", 4, 40), report)
+    End Sub
+
 End Class

@@ -1,0 +1,74 @@
+Namespace Reporting
+''' <summary>
+''' The histogram procedure (78): a histogram of each variable's values (of each group's, with a
+''' group variable), drawn by PlotRenderer.CreateHistogram; the report is the table of its bins
+''' (HistogramDefinitions.BinCounts) and the histogram.
+''' </summary>
+Friend NotInheritable Class TrendTestReport
+
+    ' Panel cells: the variables, the group variable, the histogram's settings and its check box
+    ' (edit the histogram before it is drawn).
+    Private Const VariablesCell As Integer = 1
+    Private Const GroupCell As Integer = 2
+    Private Const PlotCell As Integer = 3
+
+    Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
+        Dim count As Integer
+        Dim variables() As Factors.FactorType = Nothing
+        Cursor.Current = Cursors.WaitCursor
+        On Error GoTo Failed
+        CellWriter.ReadVariables(CStr(cells(VariablesCell).Values(0)), 0, 0, count, variables)
+        If count < 1 Then
+            Cursor.Current = Cursors.Default
+            MsgBox(StringTable.GetString(997236))
+            Exit Sub
+        End If
+        Histograms(count, variables, cells, panel)
+Done:
+        Cursor.Current = Cursors.Default
+        Exit Sub
+Failed:
+        Cursor.Current = Cursors.Default
+        StringSplitter.ShowFatalError()
+        Resume Done
+    End Sub
+
+    Private Sub Histograms(ByVal count As Integer, ByVal variables() As Factors.FactorType, ByVal cells() As ReportTypes.CellRecord, ByVal panel As FENBEFEN.PanelFrm)
+        Dim document As ReportTypes.HeType
+        Dim rulers() As ReportTypes.RulerType = Nothing
+        Dim sections() As ReportTypes.SectionListType = Nothing
+        Dim sectionCount As Integer
+        Dim groups As New PlotGroups(cells(GroupCell).Values(0))
+        Dim settings As String = CStr(cells(PlotCell).Values(0))
+        PlotReports.Begin(document, rulers)
+        For v As Integer = 1 To count
+            Dim name As String = ColumnWriter.FormatFactor(variables(v), 0, 0)
+            For group As Integer = If(groups.Given, 1, 0) To groups.Count
+                Dim values As New List(Of Double)
+                For row As Integer = 1 To CellWriter.GetCount()
+                    If Not FilterEngine.IsRowAllowed(row) OrElse (groups.Given AndAlso groups.GroupOf(row) <> group) Then Continue For
+                    Dim value As Double? = PlotGroups.ValueAt(variables(v), row)
+                    If value IsNot Nothing Then values.Add(value.Value)
+                Next
+                If values.Count = 0 Then Continue For
+                Dim edges() As Double = Nothing
+                Dim counts() As Integer = HistogramDefinitions.BinCounts(values, edges)
+                Dim table As New List(Of Object())
+                For bin As Integer = 1 To counts.Length - 1
+                    table.Add({edges(bin - 1), edges(bin), counts(bin), 100 * counts(bin) / values.Count})
+                Next
+                Dim subtitle As String = If(groups.Given, groups.Title & " = " & groups.Name(group), "")
+                PlotReports.WriteTable(name, subtitle, {"From", "To", "Count", "Percent"}, table, document, rulers)
+                Dim plotCount As Integer
+                Dim fileNames() As String = Nothing
+                Dim column() As Double = {0.0}.Concat(values).ToArray()
+                PlotRenderer.CreateHistogram("", settings, CInt(cells(PlotCell + 1).Values(0)), 0, plotCount, fileNames, values.Count, column, Trim(name & " " & subtitle), name, panel)
+                PlotReports.WritePictures(name, plotCount, fileNames, sectionCount, rulers, sections, document)
+            Next
+        Next
+        cells(PlotCell).Values(0) = settings
+        PlotReports.Finish(panel, document)
+    End Sub
+
+End Class
+End Namespace
