@@ -222,31 +222,10 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 63.</summary>
-    Friend NotInheritable Class ChartBuilder5
-        Friend Sub RenderReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ChartBuilder5) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 70.</summary>
     Friend NotInheritable Class ReportBuilder16
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder16) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 75.</summary>
-    Friend NotInheritable Class ContourPlotter
-        Friend Sub PlotContour(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ContourPlotter) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 81.</summary>
-    Friend NotInheritable Class RankReportWriter
-        Friend Sub WriteReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (RankReportWriter) is not in this build")
         End Sub
     End Class
 
@@ -345,13 +324,6 @@ Namespace Reporting
     Friend NotInheritable Class HotellingReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (HotellingReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 120.</summary>
-    Friend NotInheritable Class MosaicPlotData
-        Friend Sub Generate(ByVal formType As FENBEFEN.Enums._FormType, ByVal formOption As ReportWriter4.FormOption, ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (MosaicPlotData) is not in this build")
         End Sub
     End Class
 
@@ -572,13 +544,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 333.</summary>
-    Friend NotInheritable Class ProportionColumnReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ProportionColumnReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedures 340, 341, 342, 343, 344, 345, 346, 347, 348.</summary>
     Friend NotInheritable Class PrecisionReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -597,13 +562,6 @@ Namespace Reporting
     Friend NotInheritable Class InflatedPoissonReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (InflatedPoissonReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedures 387, 388.</summary>
-    Friend NotInheritable Class CoincidenceReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (CoincidenceReport) is not in this build")
         End Sub
     End Class
 

@@ -108,17 +108,17 @@ Failed:
         PlotWriter2.AddMetaFile(sp, plotCount, fileNames, "BarChart")
         PlotWriter2.EditSettings(AppContext.ActiveDocument.BarChartFrm, AppContext.ActiveDocument.BarChartFrm.ChartSetup, sp, Nothing, settings)
         cells(PlotCell).Values(0) = settings
-        DrawChart(sp, categories.Count - 1, values, lines)
+        DrawChart(sp, categories.Count - 1, values, If(lines, 1, sp.NumGroups + 1))
         PlotReports.WritePictures(sp.Labels.T, plotCount, fileNames, sectionCount, rulers, sections, document)
         PlotReports.Finish(panel, document)
     End Sub
 
     ''' <summary>
     ''' Draws categories 1 to numCategories along the bottom axis, each with a bar of every series
-    ''' (heights(category - 1)(series), missing ones left out) from 0, or a line a series through
-    ''' its heights.
+    ''' (heights(category - 1)(series), missing ones left out) from 0; series from firstLine on are
+    ''' lines through their heights instead.
     ''' </summary>
-    Private Shared Sub DrawChart(ByVal sp As ScatterPlots.SpInParmsType, ByVal numCategories As Integer, ByVal heights As List(Of Double()), ByVal lines As Boolean)
+    Friend Shared Sub DrawChart(ByVal sp As ScatterPlots.SpInParmsType, ByVal numCategories As Integer, ByVal heights As List(Of Double()), ByVal firstLine As Integer)
         Dim shown As IEnumerable(Of Double) = heights.SelectMany(Function(h) h.Skip(1)).Where(Function(h) h <> Missing)
         Dim plot As ScatterPlots.ScatterPlotType = PlotWriter2.NewPlot(sp, 0.5, numCategories + 0.5, Math.Min(0, If(shown.Any(), shown.Min(), 0)), Math.Max(0, If(shown.Any(), shown.Max(), 1)))
         Dim symbols As ScatterPlots.SymbolGroupsStructure = LegendDrawer.GroupSymbols(sp.NumGroups)
@@ -136,7 +136,7 @@ Failed:
                             Dim x1, x2, center As Integer
                             BoxPlotRendering.ComputeGroupBarPositions(CInt((c - 0.5) * xAxis.Slope + xAxis.Intercept), CInt((c + 0.5) * xAxis.Slope + xAxis.Intercept), 0, sp.NumGroups, s, 80, 20, x1, x2, center)
                             Dim top As Integer = CInt(heights(c - 1)(s) * yAxis.Slope + yAxis.Intercept)
-                            If lines Then
+                            If s >= firstLine Then
                                 points.Add(New PointF(center, top))
                                 PlotShapeDrawer.PlotSymbol(symbols.Group(s), center, top, g)
                             Else

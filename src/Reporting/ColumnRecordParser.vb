@@ -8,7 +8,7 @@ Namespace Reporting
                 Case 61
                     Throw New NotImplementedException("layout 61 (ColumnRecordParser) is not in this build")
                 Case 63
-                    Throw New NotImplementedException("layout 63 (ColumnRecordParser) is not in this build")
+                    PlotLayouts.CategoryPanel(FENBEFEN.Enums._ButtonType.ButtonParetoChart_73, text, count, lines, calculator)
                 Case 70
                     Throw New NotImplementedException("layout 70 (ColumnRecordParser) is not in this build")
             End Select

@@ -10,7 +10,14 @@ Namespace Reporting
                 Case 74
                     PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonBoxPlot1_61, False, False, text, count, lines, calculator)
                 Case 75
-                    Throw New NotImplementedException("layout 75 (GroupRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 5
+                    ReDim lines(count)
+                    calculator.Push(130, 110)
+                    lines(1) = calculator.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "X variable", "", 0, 200)
+                    lines(2) = calculator.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Y variable", "", 0, 200)
+                    lines(3) = calculator.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Z variable", "", 0, 200)
+                    lines(4) = calculator.ContourPlotCommand(FENBEFEN.Enums._ContourSubType.Plot, 5, lines)
                 Case 76
                     PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonDotPlot1_65, False, False, text, count, lines, calculator)
                 Case 78

@@ -10,7 +10,13 @@ Namespace Reporting
                 Case 331
                     Throw New NotImplementedException("layout 331 (LayoutRecordParser) is not in this build")
                 Case 333
-                    Throw New NotImplementedException("layout 333 (LayoutRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 4
+                    ReDim lines(count)
+                    calculator.Push(130, 110)
+                    lines(1) = calculator.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400)
+                    lines(2) = calculator.BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Lags", "1", 0, 1, 60)
+                    lines(3) = calculator.ScatterPlotCommand(FENBEFEN.Enums._PlotSubType.LagPlot, 4, lines)
                 Case 334
                     Throw New NotImplementedException("layout 334 (LayoutRecordParser) is not in this build")
             End Select

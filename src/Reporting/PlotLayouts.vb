@@ -53,5 +53,21 @@ Module PlotLayouts
         End With
     End Sub
 
+    ''' <summary>
+    ''' The panel of a chart of categories (pie, Pareto): the category variable (1), the count
+    ''' variable (2) and the chart's button (3) with its check box (4).
+    ''' </summary>
+    Sub CategoryPanel(ByVal chartButton As _ButtonType, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
+        text = "Variables"
+        count = 4
+        ReDim lines(count)
+        With calculator
+            .Push(130, 110)
+            lines(1) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Categories", "", 0, 200)
+            lines(2) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Counts", "", 0, 200)
+            lines(3) = .BuildButtonCommand(chartButton, 4, lines)
+        End With
+    End Sub
+
 End Module
 End Namespace

@@ -78,6 +78,30 @@ Module PlotWriter2
     End Sub
 
     ''' <summary>
+    ''' The scatter plot of DrawScatterPlot with each point's error bars: across from the ends of
+    ''' ErrX and up from those of ErrY, as sp.XErrorInputType and YErrorInputType give them (see
+    ''' ErrorEnds).
+    ''' </summary>
+    Friend Sub DrawErrorBarPlot(ByVal sp As ScatterPlots.SpInParmsType, ByVal data() As ScatterPlots.PlotArrayType)
+        DrawXYPlot(sp, data, False, False, Nothing, True)
+    End Sub
+
+    ''' <summary>
+    ''' The ends of a value's error bar: value -/+ UserDelta (kind Delta), UserLowerBound and
+    ''' UserUpperBound (Bounds), the value itself (None); a missing end is the value.
+    ''' </summary>
+    Friend Function ErrorEnds(ByVal value As Double, ByVal bounds As ScatterPlots.ErrorBoundsType, ByVal kind As FENBEFEN.Enums._UserErrorInputType) As Double()
+        Select Case kind
+            Case FENBEFEN.Enums._UserErrorInputType.Delta
+                Return {value - bounds.UserDelta, value + bounds.UserDelta}
+            Case FENBEFEN.Enums._UserErrorInputType.Bounds
+                Return {If(bounds.UserLowerBound = Missing, value, bounds.UserLowerBound), If(bounds.UserUpperBound = Missing, value, bounds.UserUpperBound)}
+            Case Else
+                Return {value, value}
+        End Select
+    End Function
+
+    ''' <summary>
     ''' Draws the grid points 1 to sp.NumRows as cells of the grid spacing around (X, Y), filled
     ''' from blue at the lowest Z to red at the highest, with the axes and titles of a scatter plot.
     ''' </summary>
@@ -85,7 +109,7 @@ Module PlotWriter2
         DrawXYPlot(sp, data, False, True, Nothing)
     End Sub
 
-    Private Sub DrawXYPlot(ByVal sp As ScatterPlots.SpInParmsType, ByVal data() As ScatterPlots.PlotArrayType, ByVal connected As Boolean, ByVal contour As Boolean, ByVal curve As Func(Of Integer, Double, Double))
+    Private Sub DrawXYPlot(ByVal sp As ScatterPlots.SpInParmsType, ByVal data() As ScatterPlots.PlotArrayType, ByVal connected As Boolean, ByVal contour As Boolean, ByVal curve As Func(Of Integer, Double, Double), Optional ByVal errorBars As Boolean = False)
         If data Is Nothing Then Exit Sub
         Dim numRows As Integer = Math.Min(sp.NumRows, data.Length - 1)
         Dim numGroups As Integer = Math.Max(sp.NumGroups, 1)
@@ -96,8 +120,10 @@ Module PlotWriter2
         For row As Integer = 1 To numRows
             With data(row)
                 If .X = Missing OrElse .Y = Missing OrElse .F < 0 Then Continue For
-                xMin = Math.Min(xMin, .X) : xMax = Math.Max(xMax, .X)
-                yMin = Math.Min(yMin, .Y) : yMax = Math.Max(yMax, .Y)
+                Dim xEnds() As Double = If(errorBars, ErrorEnds(.X, .ErrX, sp.XErrorInputType), {.X, .X})
+                Dim yEnds() As Double = If(errorBars, ErrorEnds(.Y, .ErrY, sp.YErrorInputType), {.Y, .Y})
+                xMin = Math.Min(xMin, xEnds.Min()) : xMax = Math.Max(xMax, xEnds.Max())
+                yMin = Math.Min(yMin, yEnds.Min()) : yMax = Math.Max(yMax, yEnds.Max())
             End With
         Next
         If xMin > xMax Then xMin = 0 : xMax = 1 : yMin = 0 : yMax = 1
@@ -115,6 +141,12 @@ Module PlotWriter2
                         With data(row)
                             If Math.Max(Math.Abs(.Group), 1) <> group OrElse .X = Missing OrElse .Y = Missing OrElse .F < 0 Then Continue For
                             points.Add(New PointF(CSng(.X * plot.Axis(3).Slope + plot.Axis(3).Intercept), CSng(.Y * plot.Axis(0).Slope + plot.Axis(0).Intercept)))
+                            If errorBars Then
+                                Dim xEnds() As Double = ErrorEnds(.X, .ErrX, sp.XErrorInputType), yEnds() As Double = ErrorEnds(.Y, .ErrY, sp.YErrorInputType)
+                                Dim point As PointF = points.Last()
+                                g.DrawLine(Pens.Black, CSng(xEnds(0) * plot.Axis(3).Slope + plot.Axis(3).Intercept), point.Y, CSng(xEnds(1) * plot.Axis(3).Slope + plot.Axis(3).Intercept), point.Y)
+                                g.DrawLine(Pens.Black, point.X, CSng(yEnds(0) * plot.Axis(0).Slope + plot.Axis(0).Intercept), point.X, CSng(yEnds(1) * plot.Axis(0).Slope + plot.Axis(0).Intercept))
+                            End If
                         End With
                     Next
                     If connected AndAlso points.Count > 1 Then

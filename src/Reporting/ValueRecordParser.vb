@@ -6,7 +6,14 @@ Namespace Reporting
         Public Sub Parse(ByRef recordType As Integer, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
             Select Case recordType
                 Case 81
-                    Throw New NotImplementedException("layout 81 (ValueRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 5
+                    ReDim lines(count)
+                    calculator.Push(130, 110)
+                    lines(1) = calculator.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Y variables", "", 0, 3, 400)
+                    lines(2) = calculator.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "X variable", "", 0, 200)
+                    lines(3) = calculator.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group variable", "", 0, 200)
+                    lines(4) = calculator.ScatterPlotCommand(FENBEFEN.Enums._PlotSubType.ManyGroups, 5, lines)
                 Case 82
                     PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonDensityPlot1_63, False, False, text, count, lines, calculator)
                 Case 83
@@ -22,17 +29,33 @@ Namespace Reporting
                 Case 88
                     PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonErrorBarPlot1_67, False, False, text, count, lines, calculator)
                 Case 89
+                    PlotLayouts.CategoryPanel(FENBEFEN.Enums._ButtonType.ButtonPieChart_77, text, count, lines, calculator)
+                Case 387
                     text = "Variables"
-                    count = 4
+                    count = 5
                     ReDim lines(count)
                     calculator.Push(130, 110)
-                    lines(1) = calculator.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Categories", "", 0, 200)
-                    lines(2) = calculator.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Counts", "", 0, 200)
-                    lines(3) = calculator.BuildButtonCommand(FENBEFEN.Enums._ButtonType.ButtonPieChart_77, 4, lines)
-                Case 387
-                    Throw New NotImplementedException("layout 387 (ValueRecordParser) is not in this build")
+                    lines(1) = calculator.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Y variable", "", 0, 200)
+                    lines(2) = calculator.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "X variable", "", 0, 200)
+                    lines(3) = calculator.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group variable", "", 0, 200)
+                    lines(4) = calculator.ScatterErrorPlotCommand(FENBEFEN.Enums._PlotSubType.ManyGroups, 5, lines)
                 Case 388
-                    Throw New NotImplementedException("layout 388 (ValueRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 29
+                    ReDim lines(count)
+                    calculator.Push(130, 110)
+                    lines(1) = calculator.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Y variable", "", 0, 200)
+                    lines(2) = calculator.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "X variable", "", 0, 200)
+                    lines(3) = calculator.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Row labels", "", 0, 200)
+                    lines(20) = calculator.BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Y error bars (0 none, 1 plus or minus, 2 limits)", "1", 0, 1, 60)
+                    lines(24) = calculator.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Y plus or minus", "", 0, 200)
+                    lines(25) = calculator.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Y lower limit", "", 0, 200)
+                    lines(26) = calculator.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Y upper limit", "", 0, 200)
+                    lines(22) = calculator.BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "X error bars (0 none, 1 plus or minus, 2 limits)", "0", 0, 1, 60)
+                    lines(27) = calculator.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "X plus or minus", "", 0, 200)
+                    lines(28) = calculator.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "X lower limit", "", 0, 200)
+                    lines(29) = calculator.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "X upper limit", "", 0, 200)
+                    lines(4) = calculator.ScatterErrorPlotCommand(FENBEFEN.Enums._PlotSubType.OneGroup, 5, lines)
             End Select
         End Sub
     End Module

@@ -133,4 +133,72 @@ Public Class PlotJobTests
         Assert.Contains(Line("c", 4, 40), report)
     End Sub
 
+    ''' <summary>Pareto chart (63): a (5), c (4) and b (1) of 10 in descending order, their cumulative percents.</summary>
+    <Fact>
+    Public Sub ParetoChartOrdersTheCategoriesByTheirCounts()
+        Dim rows()() As String = {({"a", "3"}), ({"b", "1"}), ({"a", "2"}), ({"c", "4"})}
+        Dim report = Run(63, "P_063_ParetoCharts2", rows, 1, "1", 2, "2")
+        Assert.Contains(Line("a", 5, 50, 50), report)
+        Assert.Contains(Line("c", 4, 40, 90), report)
+        Assert.Contains(Line("b", 1, 10, 100), report)
+        Assert.True(report.IndexOf(Line("c", 4, 40, 90)) < report.IndexOf(Line("b", 1, 10, 100)))
+    End Sub
+
+    ''' <summary>Contour plot (75) of Z over a 2 by 2 grid: the colors run from Z 3 to 9.</summary>
+    <Fact>
+    Public Sub ContourPlotSpansTheRangesOfItsVariables()
+        Dim rows()() As String = {({"1", "1", "3"}), ({"2", "1", "5"}), ({"1", "2", "4"}), ({"2", "2", "9"})}
+        Dim report = Run(75, "P_075_ContourPlot", rows, 1, "1", 2, "2", 3, "3")
+        Assert.Contains(Line("C1", 4, 1, 2), report)
+        Assert.Contains(Line("C3", 4, 3, 9), report)
+    End Sub
+
+    ''' <summary>Scatter plot (81): the points of each group and their ranges.</summary>
+    <Fact>
+    Public Sub ScatterPlotPlotsEachGroupsPoints()
+        Dim rows()() As String = {({"1", "10", "a"}), ({"2", "12", "a"}), ({"3", "8", "a"}), ({"4", "20", "b"}), ({"6", "25", "b"})}
+        Dim report = Run(81, "P_081_ScatPlot", rows, 1, "2", 2, "1", 3, "3")
+        Assert.Contains(Line("a", 3, 1, 3, 8, 12), report)
+        Assert.Contains(Line("b", 2, 4, 6, 20, 25), report)
+    End Sub
+
+    ''' <summary>
+    ''' Mosaic plot (120): columns f (60) and m (40) of 100; m's tile yes is 30 of all and 75 % of m.
+    ''' </summary>
+    <Fact>
+    Public Sub MosaicPlotTilesAreTheSharesOfTheTable()
+        Dim rows()() As String = {({"m", "yes", "30"}), ({"m", "no", "10"}), ({"f", "yes", "20"}), ({"f", "no", "40"})}
+        Dim report = Run(120, "P_120_MosaicPlots", rows, 1, "1", 2, "2", 3, "3")
+        Assert.Contains(Line("m, yes", 30, 30, 75), report)
+        Assert.Contains(Line("f, yes", 20, 20, 20 / 60 * 100), report)
+    End Sub
+
+    ''' <summary>
+    ''' Lag plots (333) of 1 to 5 (mean 3, sum of squares 10): lag 1 sums the products 2 + 0 + 0 +
+    ''' 2, autocorrelation 0.4; lag 2 sums -1, -0.1.
+    ''' </summary>
+    <Fact>
+    Public Sub LagPlotsAutocorrelations()
+        Dim rows()() As String = {({"1"}), ({"2"}), ({"3"}), ({"4"}), ({"5"})}
+        Dim report = Run(333, "P_333_LagPlot_1", rows, 1, "1", 2, "2")
+        Assert.Contains(Line(1, 4, 0.4), report)
+        Assert.Contains(Line(2, 3, -0.1), report)
+    End Sub
+
+    ''' <summary>
+    ''' Scatter plots with error bars: of group means (387), a's X (1, 3) and Y (10, 14) with bars
+    ''' of their standard deviations sqrt(2) and 2 sqrt(2); of rows (388), Y's plus or minus typed.
+    ''' </summary>
+    <Fact>
+    Public Sub ScatterPlotsWithErrorBars()
+        Dim groups()() As String = {({"10", "1", "a"}), ({"14", "3", "a"}), ({"30", "5", "b"}), ({"30", "7", "b"})}
+        Dim report = Run(387, "P_387_ScatPlotError_1", groups, 1, "1", 2, "2", 3, "3")
+        ReportRun.AssertShows(report, 2 - Math.Sqrt(2), 0.000001)
+        ReportRun.AssertShows(report, 12 + 2 * Math.Sqrt(2), 0.000001)
+        Dim rows()() As String = {({"10", "1", "p", "2"}), ({"20", "2", "q", "3"})}
+        report = Run(388, "P_388_ScatPlotErrorSummary_1", rows, 1, "1", 2, "2", 3, "3", 24, "4")
+        Assert.Contains(Line("p", 1, 1, 1, 10, 8, 12), report)
+        Assert.Contains(Line("q", 2, 2, 2, 20, 17, 23), report)
+    End Sub
+
 End Class

@@ -1,0 +1,68 @@
+Namespace Reporting
+''' <summary>
+''' The contour plot procedure (75): the Z variable over the X and Y variables, each row's point a
+''' cell of the grid its values form, colored from the lowest Z to the highest (the contour
+''' drawing of the response surface, ColorFillResolver.CreateContourPlot); the report is the table
+''' of the points and the ranges of X, Y and Z, and the plot.
+''' </summary>
+Friend NotInheritable Class ContourPlotter
+
+    ' Panel cells: the X, Y and Z variables, the plot's settings and its check box.
+    Private Const XCell As Integer = 1
+    Private Const PlotCell As Integer = 4
+
+    Friend Sub PlotContour(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
+        Dim document As ReportTypes.HeType
+        Dim rulers() As ReportTypes.RulerType = Nothing
+        Dim sections() As ReportTypes.SectionListType = Nothing
+        Dim sectionCount, count As Integer
+        Dim variables(3) As Factors.FactorType
+        Cursor.Current = Cursors.WaitCursor
+        On Error GoTo Failed
+        For axis As Integer = 1 To 3
+            Dim found() As Factors.FactorType = Nothing
+            CellWriter.ReadVariables(CStr(cells(XCell + axis - 1).Values(0)), 0, 0, count, found)
+            If count < 1 Then
+                Cursor.Current = Cursors.Default
+                MsgBox(StringTable.GetString(If(axis = 1, 997382, 997236)))
+                Exit Sub
+            End If
+            variables(axis) = found(1)
+        Next
+        Dim values(3) As List(Of Double)
+        For axis As Integer = 1 To 3
+            values(axis) = New List(Of Double) From {0}
+        Next
+        For row As Integer = 1 To CellWriter.GetCount()
+            If Not FilterEngine.IsRowAllowed(row) Then Continue For
+            Dim x As Double? = PlotGroups.ValueAt(variables(1), row), y As Double? = PlotGroups.ValueAt(variables(2), row), z As Double? = PlotGroups.ValueAt(variables(3), row)
+            If x Is Nothing OrElse y Is Nothing OrElse z Is Nothing Then Continue For
+            values(1).Add(x.Value) : values(2).Add(y.Value) : values(3).Add(z.Value)
+        Next
+        Dim labels As ScatterPlots.LabelSubstitutesType
+        labels.X = ColumnWriter.FormatFactor(variables(1), 0, 0)
+        labels.Y = ColumnWriter.FormatFactor(variables(2), 0, 0)
+        labels.Z = ColumnWriter.FormatFactor(variables(3), 0, 0)
+        labels.T = labels.Z
+        Dim table As New List(Of Object())
+        For axis As Integer = 1 To 3
+            If values(axis).Count > 1 Then table.Add({ColumnWriter.FormatFactor(variables(axis), 0, 0), values(axis).Count - 1, values(axis).Skip(1).Min(), values(axis).Skip(1).Max()})
+        Next
+        PlotReports.Begin(document, rulers)
+        PlotReports.WriteTable(labels.T, "", {"", "N", "Minimum", "Maximum"}, table, document, rulers)
+        Dim plotCount As Integer
+        Dim fileNames() As String = Nothing
+        ColorFillResolver.CreateContourPlot(FENBEFEN.Enums._ContourSubType.Plot, values(1).Count - 1, values(1).ToArray(), values(2).ToArray(), values(3).ToArray(), labels, plotCount, fileNames, PlotCell + 1, PlotCell, cells, panel)
+        PlotReports.WritePictures(labels.T, plotCount, fileNames, sectionCount, rulers, sections, document)
+        PlotReports.Finish(panel, document)
+Done:
+        Cursor.Current = Cursors.Default
+        Exit Sub
+Failed:
+        Cursor.Current = Cursors.Default
+        StringSplitter.ShowFatalError()
+        Resume Done
+    End Sub
+
+End Class
+End Namespace

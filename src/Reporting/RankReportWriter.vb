@@ -1,0 +1,88 @@
+Namespace Reporting
+''' <summary>
+''' The scatter plot procedure (81): each Y variable against the X variable, a symbol each group
+''' of the group variable, drawn by the scatter plot writer (PlotWriter2.WritePlot); the report is
+''' the table of the points each group plots and their ranges, and the plot.
+''' </summary>
+Friend NotInheritable Class RankReportWriter
+
+    ' Panel cells: the Y variables, the X variable, the group variable, the plot's settings and
+    ' its check box.
+    Private Const YCell As Integer = 1
+    Private Const XCell As Integer = 2
+    Private Const GroupCell As Integer = 3
+    Private Const PlotCell As Integer = 4
+
+    Friend Sub WriteReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
+        Dim yCount, xCount As Integer
+        Dim yVariables() As Factors.FactorType = Nothing, xVariables() As Factors.FactorType = Nothing
+        Cursor.Current = Cursors.WaitCursor
+        On Error GoTo Failed
+        CellWriter.ReadVariables(CStr(cells(YCell).Values(0)), 0, 0, yCount, yVariables)
+        CellWriter.ReadVariables(CStr(cells(XCell).Values(0)), 0, 0, xCount, xVariables)
+        If yCount < 1 OrElse xCount < 1 Then
+            Cursor.Current = Cursors.Default
+            MsgBox(StringTable.GetString(If(yCount < 1, 997236, 997382)))
+            Exit Sub
+        End If
+        Plots(yCount, yVariables, xVariables(1), cells, panel)
+Done:
+        Cursor.Current = Cursors.Default
+        Exit Sub
+Failed:
+        Cursor.Current = Cursors.Default
+        StringSplitter.ShowFatalError()
+        Resume Done
+    End Sub
+
+    Private Sub Plots(ByVal yCount As Integer, ByVal yVariables() As Factors.FactorType, ByVal xVariable As Factors.FactorType, ByVal cells() As ReportTypes.CellRecord, ByVal panel As FENBEFEN.PanelFrm)
+        Dim document As ReportTypes.HeType
+        Dim rulers() As ReportTypes.RulerType = Nothing
+        Dim sections() As ReportTypes.SectionListType = Nothing
+        Dim sectionCount As Integer
+        Dim groups As New PlotGroups(cells(GroupCell).Values(0))
+        Dim settings As String = CStr(cells(PlotCell).Values(0))
+        Dim xName As String = ColumnWriter.FormatFactor(xVariable, 0, 0)
+        PlotReports.Begin(document, rulers)
+        For v As Integer = 1 To yCount
+            Dim yName As String = ColumnWriter.FormatFactor(yVariables(v), 0, 0)
+            Dim points As New List(Of ScatterPlots.PlotArrayType) From {Nothing}
+            For row As Integer = 1 To CellWriter.GetCount()
+                If Not FilterEngine.IsRowAllowed(row) Then Continue For
+                Dim x As Double? = PlotGroups.ValueAt(xVariable, row), y As Double? = PlotGroups.ValueAt(yVariables(v), row)
+                Dim group As Integer = If(groups.Given, groups.GroupOf(row), 1)
+                If x Is Nothing OrElse y Is Nothing OrElse group = 0 Then Continue For
+                points.Add(New ScatterPlots.PlotArrayType With {.X = x.Value, .Y = y.Value, .Group = group, .Row = row, .F = 1, .W = 1})
+            Next
+            Dim sp As ScatterPlots.SpInParmsType
+            sp.Labels.T = yName
+            sp.Labels.X = xName
+            sp.Labels.Y = yName
+            sp.Labels.G = groups.Title
+            sp.NumGroups = If(groups.Given, groups.Count, 1)
+            sp.GroupName = If(groups.Given, groups.Names(), {"", ""})
+            sp.NumRows = points.Count - 1
+            sp.EditInteractive = CInt(cells(PlotCell + 1).Values(0))
+            PlotReports.WriteTable(yName, xName, {"", "N", "X minimum", "X maximum", "Y minimum", "Y maximum"}, RangeRows(sp, points), document, rulers)
+            Dim plotCount As Integer
+            Dim fileNames() As String = Nothing
+            PlotWriter2.WritePlot(sp, points.ToArray(), plotCount, fileNames, settings, panel)
+            PlotReports.WritePictures(yName, plotCount, fileNames, sectionCount, rulers, sections, document)
+        Next
+        cells(PlotCell).Values(0) = settings
+        PlotReports.Finish(panel, document)
+    End Sub
+
+    ''' <summary>A row a group of the points (from index 1): its name, count and X and Y ranges.</summary>
+    Friend Shared Function RangeRows(ByVal sp As ScatterPlots.SpInParmsType, ByVal points As List(Of ScatterPlots.PlotArrayType)) As List(Of Object())
+        Dim rows As New List(Of Object())
+        For group As Integer = 1 To sp.NumGroups
+            Dim shown As List(Of ScatterPlots.PlotArrayType) = points.Skip(1).Where(Function(p) p.Group = group).ToList()
+            If shown.Count = 0 Then Continue For
+            rows.Add({sp.GroupName(group), shown.Count, shown.Min(Function(p) p.X), shown.Max(Function(p) p.X), shown.Min(Function(p) p.Y), shown.Max(Function(p) p.Y)})
+        Next
+        Return rows
+    End Function
+
+End Class
+End Namespace
