@@ -200,7 +200,7 @@ Failed:
             End If
         Next
         PlotReports.WriteTable(title, box.SPL.Labels.X, heads, rows, _document, _rulers)
-        Dim plotCount As Integer
+        Dim plotCount As Integer = 0
         Dim fileNames() As String = Nothing
         ReportWriter4.ShowPlotForm(_kind, ReportWriter4.FormOption.None, box.SPL.NumRows, box, plotCount, fileNames, settings, CInt(_cells(PlotCell + 1).Values(0)), _panel, True)
         _cells(PlotCell).Values(0) = settings

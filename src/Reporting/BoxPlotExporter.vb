@@ -102,7 +102,7 @@ Failed:
         sp.EditInteractive = CInt(cells(PlotCell + 1).Values(0))
         PlotReports.Begin(document, rulers)
         PlotReports.WriteTable(sp.Labels.T, groups.Title, heads, table, document, rulers)
-        Dim plotCount As Integer
+        Dim plotCount As Integer = 0
         Dim fileNames() As String = Nothing
         Dim settings As String = CStr(cells(PlotCell).Values(0))
         PlotWriter2.AddMetaFile(sp, plotCount, fileNames, "BarChart")

@@ -54,7 +54,7 @@ Failed:
         Next
         PlotReports.Begin(document, rulers)
         PlotReports.WriteTable(categories.Title, "", {"", "Count", "Percent", "Cumulative percent"}, table, document, rulers)
-        Dim plotCount As Integer
+        Dim plotCount As Integer = 0
         Dim fileNames() As String = Nothing
         Dim settings As String = CStr(cells(PlotCell).Values(0))
         PlotWriter2.AddMetaFile(sp, plotCount, fileNames, "ParetoChart")

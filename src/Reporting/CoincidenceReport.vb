@@ -99,7 +99,7 @@ Failed:
         Next
         PlotReports.Begin(document, rulers)
         PlotReports.WriteTable(yName, xName, {"", "X", "X lower", "X upper", "Y", "Y lower", "Y upper"}, table, document, rulers)
-        Dim plotCount As Integer
+        Dim plotCount As Integer = 0
         Dim fileNames() As String = Nothing
         Dim settings As String = CStr(cells(PlotCell).Values(0))
         PlotWriter2.AddMetaFile(sp, plotCount, fileNames, "ScatterPlot")

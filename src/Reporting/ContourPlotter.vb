@@ -50,7 +50,7 @@ Friend NotInheritable Class ContourPlotter
         Next
         PlotReports.Begin(document, rulers)
         PlotReports.WriteTable(labels.T, "", {"", "N", "Minimum", "Maximum"}, table, document, rulers)
-        Dim plotCount As Integer
+        Dim plotCount As Integer = 0
         Dim fileNames() As String = Nothing
         ColorFillResolver.CreateContourPlot(FENBEFEN.Enums._ContourSubType.Plot, values(1).Count - 1, values(1).ToArray(), values(2).ToArray(), values(3).ToArray(), labels, plotCount, fileNames, PlotCell + 1, PlotCell, cells, panel)
         PlotReports.WritePictures(labels.T, plotCount, fileNames, sectionCount, rulers, sections, document)

@@ -42,7 +42,7 @@ Friend NotInheritable Class EquivalenceReport
         Next
         PlotReports.Begin(document, rulers)
         PlotReports.WriteTable(categories.Title, "", {"", "Count", "Percent"}, table, document, rulers)
-        Dim plotCount As Integer
+        Dim plotCount As Integer = 0
         Dim fileNames() As String = Nothing
         Dim settings As String = CStr(cells(PlotCell).Values(0))
         PlotWriter2.AddMetaFile(pie.SPL, plotCount, fileNames, "PieChart")

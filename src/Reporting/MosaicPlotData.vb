@@ -69,7 +69,7 @@ Failed:
         sp.EditInteractive = CInt(cells(PlotCell + 1).Values(0))
         PlotReports.Begin(document, rulers)
         PlotReports.WriteTable(sp.Labels.T, "", {"", "Count", "Percent of all", "Percent of " & first.Title}, table, document, rulers)
-        Dim plotCount As Integer
+        Dim plotCount As Integer = 0
         Dim fileNames() As String = Nothing
         Dim settings As String = CStr(cells(PlotCell).Values(0))
         PlotWriter2.AddMetaFile(sp, plotCount, fileNames, "MosaicPlot")

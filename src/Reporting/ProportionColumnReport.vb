@@ -51,7 +51,7 @@ Failed:
             Dim mean As Double = If(series.Count > 0, series.Average(), 0)
             Dim spread As Double = series.Sum(Function(x) (x - mean) ^ 2)
             Dim table As New List(Of Object())
-            Dim plotCount As Integer
+            Dim plotCount As Integer = 0
             Dim fileNames() As String = Nothing
             For lag As Integer = 1 To Math.Min(lags, series.Count - 1)
                 Dim products As Double = 0
@@ -61,7 +61,7 @@ Failed:
                     points(t - lag + 1) = New ScatterPlots.PlotArrayType With {.X = series(t - lag), .Y = series(t), .Group = 1, .F = 1, .W = 1}
                 Next
                 table.Add({lag, series.Count - lag, If(spread > 0, products / spread, Missing)})
-                Dim sp As ScatterPlots.SpInParmsType
+                Dim sp As ScatterPlots.SpInParmsType = Nothing
                 sp.Labels.T = name
                 sp.Labels.X = name & " (t - " & lag & ")"
                 sp.Labels.Y = name

@@ -54,7 +54,7 @@ Failed:
                 If x Is Nothing OrElse y Is Nothing OrElse group = 0 Then Continue For
                 points.Add(New ScatterPlots.PlotArrayType With {.X = x.Value, .Y = y.Value, .Group = group, .Row = row, .F = 1, .W = 1})
             Next
-            Dim sp As ScatterPlots.SpInParmsType
+            Dim sp As ScatterPlots.SpInParmsType = Nothing
             sp.Labels.T = yName
             sp.Labels.X = xName
             sp.Labels.Y = yName
@@ -64,7 +64,7 @@ Failed:
             sp.NumRows = points.Count - 1
             sp.EditInteractive = CInt(cells(PlotCell + 1).Values(0))
             PlotReports.WriteTable(yName, xName, {"", "N", "X minimum", "X maximum", "Y minimum", "Y maximum"}, RangeRows(sp, points), document, rulers)
-            Dim plotCount As Integer
+            Dim plotCount As Integer = 0
             Dim fileNames() As String = Nothing
             PlotWriter2.WritePlot(sp, points.ToArray(), plotCount, fileNames, settings, panel)
             PlotReports.WritePictures(yName, plotCount, fileNames, sectionCount, rulers, sections, document)

@@ -59,7 +59,7 @@ Failed:
                 Next
                 Dim subtitle As String = If(groups.Given, groups.Title & " = " & groups.Name(group), "")
                 PlotReports.WriteTable(name, subtitle, {"From", "To", "Count", "Percent"}, table, document, rulers)
-                Dim plotCount As Integer
+                Dim plotCount As Integer = 0
                 Dim fileNames() As String = Nothing
                 Dim column() As Double = {0.0}.Concat(values).ToArray()
                 PlotRenderer.CreateHistogram("", settings, CInt(cells(PlotCell + 1).Values(0)), 0, plotCount, fileNames, values.Count, column, Trim(name & " " & subtitle), name, panel)
