@@ -25,10 +25,7 @@ Friend NotInheritable Class AnovaReport
     Private _cells() As ReportTypes.CellRecord
     Private _panel As FENBEFEN.PanelFrm
     Private _kind As _FormType
-    Private _document As ReportTypes.HeType
-    Private _rulers() As ReportTypes.RulerType
-    Private _sections() As ReportTypes.SectionListType
-    Private _sectionCount As Integer
+    Private _report As PlotTableReport
 
     ''' <summary>The plot form of the run switch's form type.</summary>
     Private Shared Function PlotForm(ByVal formType As _FormType) As _FormType
@@ -54,39 +51,29 @@ Friend NotInheritable Class AnovaReport
         _cells = cells
         _panel = panel
         _kind = PlotForm(formType)
+        Dim summaries As Boolean = (procedureId = 391 OrElse procedureId = 392)
+        PlotTableReport.Run(Sub() Plots(summaries))
+    End Sub
+
+    Private Sub Plots(ByVal summaries As Boolean)
         Dim twoFactors As Boolean = (_kind = _FormType.BoxPlotFrm2 OrElse _kind = _FormType.DotPlotFrm2 OrElse _kind = _FormType.PercentileFrm2 OrElse _kind = _FormType.DensityPlotFrm2 OrElse _kind = _FormType.ErrorBarFrm2 OrElse _kind = _FormType.HistogramFrm2 OrElse _kind = _FormType.ComboFrm2)
-        Dim count As Integer
-        Dim variables() As Factors.FactorType = Nothing
-        Cursor.Current = Cursors.WaitCursor
-        On Error GoTo Failed
-        CellWriter.ReadVariables(CStr(cells(VariablesCell).Values(0)), 0, 0, count, variables)
-        If count < 1 Then
-            Cursor.Current = Cursors.Default
-            MsgBox(StringTable.GetString(997236))
-            Exit Sub
-        End If
-        Dim first As New PlotGroups(cells(FirstGroupCell).Values(0))
-        Dim second As New PlotGroups(If(twoFactors, cells(SecondGroupCell).Values(0), ""))
-        PlotReports.Begin(_document, _rulers)
-        If procedureId = 391 OrElse procedureId = 392 Then
+        Dim variables() As Factors.FactorType = PlotTableReport.Variables(_cells(VariablesCell).Values(0), 997236)
+        If variables Is Nothing Then Exit Sub
+        Dim first As New PlotGroups(_cells(FirstGroupCell).Values(0))
+        Dim second As New PlotGroups(If(twoFactors, _cells(SecondGroupCell).Values(0), ""))
+        _report = New PlotTableReport()
+        If summaries Then
             PlotSummaries(variables(1), first, second)
         ElseIf first.Given AndAlso (second.Given OrElse Not twoFactors) Then
             ' Each variable is plotted by the groups.
-            For v As Integer = 1 To count
-                PlotValues({variables(v)}, first, second)
+            For Each variable As Factors.FactorType In variables.Skip(1)
+                PlotValues({variable}, first, second)
             Next
         Else
             ' The variables are the levels of the factor no group variable gives.
-            PlotValues(variables.Skip(1).Take(count).ToArray(), first, second)
+            PlotValues(variables.Skip(1).ToArray(), first, second)
         End If
-        PlotReports.Finish(_panel, _document)
-Done:
-        Cursor.Current = Cursors.Default
-        Exit Sub
-Failed:
-        Cursor.Current = Cursors.Default
-        StringSplitter.ShowFatalError()
-        Resume Done
+        _report.Finish(_panel)
     End Sub
 
     ''' <summary>
@@ -125,7 +112,7 @@ Failed:
     ''' </summary>
     Private Sub PlotSummaries(ByVal variable As Factors.FactorType, ByVal first As PlotGroups, ByVal second As PlotGroups)
         Dim errorInput As Integer = CInt(Val(_cells(ErrorInputCell).Values(0)))
-        Dim delta() As Factors.FactorType = Columns(DeltaCell), lower() As Factors.FactorType = Columns(LowerCell), upper() As Factors.FactorType = Columns(UpperCell)
+        Dim delta As Factors.FactorType = PlotGroups.Column(_cells(DeltaCell).Values(0)), lower As Factors.FactorType = PlotGroups.Column(_cells(LowerCell).Values(0)), upper As Factors.FactorType = PlotGroups.Column(_cells(UpperCell).Values(0))
         Dim rows As New List(Of Integer) From {0}
         Dim values As New List(Of Double) From {0}, levels1 As New List(Of Integer) From {0}, levels2 As New List(Of Integer) From {0}
         For row As Integer = 1 To CellWriter.GetCount()
@@ -146,23 +133,15 @@ Failed:
         box.SPL.YErrorInputType = CType(errorInput, _UserErrorInputType)
         For k As Integer = 1 To rows.Count - 1
             With box.XYData(k).ErrY
-                If delta.Length > 1 Then .UserDelta = If(PlotGroups.ValueAt(delta(1), rows(k)), 0)
-                If lower.Length > 1 Then .UserLowerBound = If(PlotGroups.ValueAt(lower(1), rows(k)), Missing)
-                If upper.Length > 1 Then .UserUpperBound = If(PlotGroups.ValueAt(upper(1), rows(k)), Missing)
+                .UserDelta = If(PlotGroups.ValueAt(delta, rows(k)), 0)
+                .UserLowerBound = If(PlotGroups.ValueAt(lower, rows(k)), Missing)
+                .UserUpperBound = If(PlotGroups.ValueAt(upper, rows(k)), Missing)
             End With
         Next
         WritePlot(box, name)
     End Sub
 
     Private Const Missing As Double = -1.7E+308
-
-    ''' <summary>The variables of a panel cell, from index 1.</summary>
-    Private Function Columns(ByVal cell As Integer) As Factors.FactorType()
-        Dim count As Integer
-        Dim result() As Factors.FactorType = Nothing
-        CellWriter.ReadVariables(CStr(If(_cells(cell).Values(0), "")), 0, 0, count, result)
-        Return If(count > 0, result, {New Factors.FactorType})
-    End Function
 
     ''' <summary>
     ''' The table of what the plot of box draws of each group (the error bars' center and ends, or
@@ -199,12 +178,12 @@ Failed:
                 End With
             End If
         Next
-        PlotReports.WriteTable(title, box.SPL.Labels.X, heads, rows, _document, _rulers)
+        _report.WriteTable(title, box.SPL.Labels.X, heads, rows)
         Dim plotCount As Integer = 0
         Dim fileNames() As String = Nothing
         ReportWriter4.ShowPlotForm(_kind, ReportWriter4.FormOption.None, box.SPL.NumRows, box, plotCount, fileNames, settings, CInt(_cells(PlotCell + 1).Values(0)), _panel, True)
         _cells(PlotCell).Values(0) = settings
-        PlotReports.WritePictures(title, plotCount, fileNames, _sectionCount, _rulers, _sections, _document)
+        _report.WritePictures(title, plotCount, fileNames)
     End Sub
 
 End Class

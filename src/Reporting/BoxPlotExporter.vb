@@ -18,32 +18,15 @@ Friend NotInheritable Class BoxPlotExporter
     Private Const Missing As Double = -1.7E+308
 
     Friend Sub BuildBoxPlot(ByVal formType As _FormType, ByVal formOption As ReportWriter4.FormOption, ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-        Dim count As Integer
-        Dim variables() As Factors.FactorType = Nothing
-        Cursor.Current = Cursors.WaitCursor
-        On Error GoTo Failed
-        CellWriter.ReadVariables(CStr(cells(VariablesCell).Values(0)), 0, 0, count, variables)
-        If count < 1 Then
-            Cursor.Current = Cursors.Default
-            MsgBox(StringTable.GetString(997236))
-            Exit Sub
-        End If
-        Chart(formType = _FormType.ANOVA_Summarized, formOption = ReportWriter4.FormOption.Two, count, variables, cells, panel)
-Done:
-        Cursor.Current = Cursors.Default
-        Exit Sub
-Failed:
-        Cursor.Current = Cursors.Default
-        StringSplitter.ShowFatalError()
-        Resume Done
+        Dim settings() As ReportTypes.CellRecord = cells, owner As FENBEFEN.PanelFrm = panel
+        PlotTableReport.Run(Sub() Chart(formType = _FormType.ANOVA_Summarized, formOption = ReportWriter4.FormOption.Two, settings, owner))
     End Sub
 
     ''' <summary>The table and the chart of variables 1 to count (see the class).</summary>
-    Private Sub Chart(ByVal summarized As Boolean, ByVal lines As Boolean, ByVal count As Integer, ByVal variables() As Factors.FactorType, ByVal cells() As ReportTypes.CellRecord, ByVal panel As FENBEFEN.PanelFrm)
-        Dim document As ReportTypes.HeType
-        Dim rulers() As ReportTypes.RulerType = Nothing
-        Dim sections() As ReportTypes.SectionListType = Nothing
-        Dim sectionCount As Integer
+    Private Sub Chart(ByVal summarized As Boolean, ByVal lines As Boolean, ByVal cells() As ReportTypes.CellRecord, ByVal panel As FENBEFEN.PanelFrm)
+        Dim variables() As Factors.FactorType = PlotTableReport.Variables(cells(VariablesCell).Values(0), 997236)
+        If variables Is Nothing Then Exit Sub
+        Dim count As Integer = variables.Length - 1
         Dim groups As New PlotGroups(cells(GroupCell).Values(0))
         Dim variableNames() As String = Enumerable.Range(0, count + 1).Select(Function(v) If(v = 0, "", ColumnWriter.FormatFactor(variables(v), 0, 0))).ToArray()
         Dim categories As New List(Of String) From {""}
@@ -100,8 +83,8 @@ Failed:
         sp.NumGroups = series.Length - 1
         sp.GroupName = series
         sp.EditInteractive = CInt(cells(PlotCell + 1).Values(0))
-        PlotReports.Begin(document, rulers)
-        PlotReports.WriteTable(sp.Labels.T, groups.Title, heads, table, document, rulers)
+        Dim report As New PlotTableReport()
+        report.WriteTable(sp.Labels.T, groups.Title, heads, table)
         Dim plotCount As Integer = 0
         Dim fileNames() As String = Nothing
         Dim settings As String = CStr(cells(PlotCell).Values(0))
@@ -109,8 +92,8 @@ Failed:
         PlotWriter2.EditSettings(AppContext.ActiveDocument.BarChartFrm, AppContext.ActiveDocument.BarChartFrm.ChartSetup, sp, Nothing, settings)
         cells(PlotCell).Values(0) = settings
         DrawChart(sp, categories.Count - 1, values, If(lines, 1, sp.NumGroups + 1))
-        PlotReports.WritePictures(sp.Labels.T, plotCount, fileNames, sectionCount, rulers, sections, document)
-        PlotReports.Finish(panel, document)
+        report.WritePictures(sp.Labels.T, plotCount, fileNames)
+        report.Finish(panel)
     End Sub
 
     ''' <summary>

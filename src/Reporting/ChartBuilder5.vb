@@ -12,29 +12,13 @@ Friend NotInheritable Class ChartBuilder5
     Private Const PlotCell As Integer = 3
 
     Friend Sub RenderReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-        Cursor.Current = Cursors.WaitCursor
-        On Error GoTo Failed
-        Dim categories As New PlotGroups(cells(CategoryCell).Values(0))
-        If Not categories.Given Then
-            Cursor.Current = Cursors.Default
-            MsgBox(StringTable.GetString(997236))
-            Exit Sub
-        End If
-        Chart(categories, cells, panel)
-Done:
-        Cursor.Current = Cursors.Default
-        Exit Sub
-Failed:
-        Cursor.Current = Cursors.Default
-        StringSplitter.ShowFatalError()
-        Resume Done
+        Dim settings() As ReportTypes.CellRecord = cells, owner As FENBEFEN.PanelFrm = panel
+        PlotTableReport.Run(Sub() Chart(settings, owner))
     End Sub
 
-    Private Sub Chart(ByVal categories As PlotGroups, ByVal cells() As ReportTypes.CellRecord, ByVal panel As FENBEFEN.PanelFrm)
-        Dim document As ReportTypes.HeType
-        Dim rulers() As ReportTypes.RulerType = Nothing
-        Dim sections() As ReportTypes.SectionListType = Nothing
-        Dim sectionCount As Integer
+    Private Sub Chart(ByVal cells() As ReportTypes.CellRecord, ByVal panel As FENBEFEN.PanelFrm)
+        If PlotTableReport.Variables(cells(CategoryCell).Values(0), 997236) Is Nothing Then Exit Sub
+        Dim categories As New PlotGroups(cells(CategoryCell).Values(0))
         Dim counts() As Double = PlotGroups.CategoryCounts(categories, cells(CountCell).Values(0))
         Dim total As Double = counts.Sum()
         ' Descending counts; equal counts keep the categories' order.
@@ -52,8 +36,8 @@ Failed:
             table.Add({categories.Name(group), counts(group), 100 * counts(group) / total, 100 * cumulative / total})
             heights.Add({0, counts(group), cumulative})
         Next
-        PlotReports.Begin(document, rulers)
-        PlotReports.WriteTable(categories.Title, "", {"", "Count", "Percent", "Cumulative percent"}, table, document, rulers)
+        Dim report As New PlotTableReport()
+        report.WriteTable(categories.Title, "", {"", "Count", "Percent", "Cumulative percent"}, table)
         Dim plotCount As Integer = 0
         Dim fileNames() As String = Nothing
         Dim settings As String = CStr(cells(PlotCell).Values(0))
@@ -61,8 +45,8 @@ Failed:
         PlotWriter2.EditSettings(AppContext.ActiveDocument.ParetoFrm, AppContext.ActiveDocument.ParetoFrm.ChartSetup, sp, Nothing, settings)
         cells(PlotCell).Values(0) = settings
         BoxPlotExporter.DrawChart(sp, categories.Count, heights, 2)
-        PlotReports.WritePictures(categories.Title, plotCount, fileNames, sectionCount, rulers, sections, document)
-        PlotReports.Finish(panel, document)
+        report.WritePictures(categories.Title, plotCount, fileNames)
+        report.Finish(panel)
     End Sub
 
 End Class

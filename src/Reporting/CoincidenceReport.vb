@@ -23,32 +23,13 @@ Friend NotInheritable Class CoincidenceReport
     Private Const Missing As Double = -1.7E+308
 
     Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-        Dim yCount, xCount As Integer
-        Dim yVariables() As Factors.FactorType = Nothing, xVariables() As Factors.FactorType = Nothing
-        Cursor.Current = Cursors.WaitCursor
-        On Error GoTo Failed
-        CellWriter.ReadVariables(CStr(cells(YCell).Values(0)), 0, 0, yCount, yVariables)
-        CellWriter.ReadVariables(CStr(cells(XCell).Values(0)), 0, 0, xCount, xVariables)
-        If yCount < 1 OrElse xCount < 1 Then
-            Cursor.Current = Cursors.Default
-            MsgBox(StringTable.GetString(If(yCount < 1, 997236, 997382)))
-            Exit Sub
-        End If
-        Plot(procedureId = 388, yVariables(1), xVariables(1), cells, panel)
-Done:
-        Cursor.Current = Cursors.Default
-        Exit Sub
-Failed:
-        Cursor.Current = Cursors.Default
-        StringSplitter.ShowFatalError()
-        Resume Done
+        Dim settings() As ReportTypes.CellRecord = cells, owner As FENBEFEN.PanelFrm = panel, summaries As Boolean = (procedureId = 388)
+        PlotTableReport.Run(Sub() Plot(summaries, settings, owner))
     End Sub
 
-    Private Sub Plot(ByVal summaries As Boolean, ByVal yVariable As Factors.FactorType, ByVal xVariable As Factors.FactorType, ByVal cells() As ReportTypes.CellRecord, ByVal panel As FENBEFEN.PanelFrm)
-        Dim document As ReportTypes.HeType
-        Dim rulers() As ReportTypes.RulerType = Nothing
-        Dim sections() As ReportTypes.SectionListType = Nothing
-        Dim sectionCount As Integer
+    Private Sub Plot(ByVal summaries As Boolean, ByVal cells() As ReportTypes.CellRecord, ByVal panel As FENBEFEN.PanelFrm)
+        If PlotTableReport.Variables(cells(YCell).Values(0), 997236) Is Nothing OrElse PlotTableReport.Variables(cells(XCell).Values(0), 997382) Is Nothing Then Exit Sub
+        Dim yVariable As Factors.FactorType = PlotGroups.Column(cells(YCell).Values(0)), xVariable As Factors.FactorType = PlotGroups.Column(cells(XCell).Values(0))
         Dim groups As New PlotGroups(cells(GroupCell).Values(0))
         Dim points As New List(Of ScatterPlots.PlotArrayType) From {Nothing}
         Dim names As New List(Of String) From {""}
@@ -97,8 +78,8 @@ Failed:
             Dim xEnds() As Double = PlotWriter2.ErrorEnds(points(k).X, points(k).ErrX, sp.XErrorInputType), yEnds() As Double = PlotWriter2.ErrorEnds(points(k).Y, points(k).ErrY, sp.YErrorInputType)
             table.Add({names(k), points(k).X, xEnds(0), xEnds(1), points(k).Y, yEnds(0), yEnds(1)})
         Next
-        PlotReports.Begin(document, rulers)
-        PlotReports.WriteTable(yName, xName, {"", "X", "X lower", "X upper", "Y", "Y lower", "Y upper"}, table, document, rulers)
+        Dim report As New PlotTableReport()
+        report.WriteTable(yName, xName, {"", "X", "X lower", "X upper", "Y", "Y lower", "Y upper"}, table)
         Dim plotCount As Integer = 0
         Dim fileNames() As String = Nothing
         Dim settings As String = CStr(cells(PlotCell).Values(0))
@@ -106,20 +87,13 @@ Failed:
         PlotWriter2.EditSettings(AppContext.ActiveDocument.ScatterPlotErrorFrm, AppContext.ActiveDocument.ScatterPlotErrorFrm.PlotSetup, sp, points.ToArray(), settings)
         cells(PlotCell).Values(0) = settings
         PlotWriter2.DrawErrorBarPlot(sp, points.ToArray())
-        PlotReports.WritePictures(yName, plotCount, fileNames, sectionCount, rulers, sections, document)
-        PlotReports.Finish(panel, document)
+        report.WritePictures(yName, plotCount, fileNames)
+        report.Finish(panel)
     End Sub
 
     ''' <summary>The error columns of an axis: plus or minus, lower and upper limit (cells first to first + 2).</summary>
     Private Shared Function ErrorColumns(ByVal cells() As ReportTypes.CellRecord, ByVal first As Integer) As Factors.FactorType()
-        Dim columns(2) As Factors.FactorType
-        For k As Integer = 0 To 2
-            Dim count As Integer
-            Dim found() As Factors.FactorType = Nothing
-            CellWriter.ReadVariables(CStr(If(cells(first + k).Values(0), "")), 0, 0, count, found)
-            If count > 0 Then columns(k) = found(1)
-        Next
-        Return columns
+        Return Enumerable.Range(first, 3).Select(Function(cell) PlotGroups.Column(cells(cell).Values(0))).ToArray()
     End Function
 
     ''' <summary>A row's error bar values in the error columns (missing where a column is not given).</summary>

@@ -12,22 +12,15 @@ Friend NotInheritable Class ContourPlotter
     Private Const PlotCell As Integer = 4
 
     Friend Sub PlotContour(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-        Dim document As ReportTypes.HeType
-        Dim rulers() As ReportTypes.RulerType = Nothing
-        Dim sections() As ReportTypes.SectionListType = Nothing
-        Dim sectionCount, count As Integer
+        Dim settings() As ReportTypes.CellRecord = cells, owner As FENBEFEN.PanelFrm = panel
+        PlotTableReport.Run(Sub() Plot(settings, owner))
+    End Sub
+
+    Private Sub Plot(ByVal cells() As ReportTypes.CellRecord, ByVal panel As FENBEFEN.PanelFrm)
         Dim variables(3) As Factors.FactorType
-        Cursor.Current = Cursors.WaitCursor
-        On Error GoTo Failed
         For axis As Integer = 1 To 3
-            Dim found() As Factors.FactorType = Nothing
-            CellWriter.ReadVariables(CStr(cells(XCell + axis - 1).Values(0)), 0, 0, count, found)
-            If count < 1 Then
-                Cursor.Current = Cursors.Default
-                MsgBox(StringTable.GetString(If(axis = 1, 997382, 997236)))
-                Exit Sub
-            End If
-            variables(axis) = found(1)
+            If PlotTableReport.Variables(cells(XCell + axis - 1).Values(0), If(axis = 1, 997382, 997236)) Is Nothing Then Exit Sub
+            variables(axis) = PlotGroups.Column(cells(XCell + axis - 1).Values(0))
         Next
         Dim values(3) As List(Of Double)
         For axis As Integer = 1 To 3
@@ -48,20 +41,13 @@ Friend NotInheritable Class ContourPlotter
         For axis As Integer = 1 To 3
             If values(axis).Count > 1 Then table.Add({ColumnWriter.FormatFactor(variables(axis), 0, 0), values(axis).Count - 1, values(axis).Skip(1).Min(), values(axis).Skip(1).Max()})
         Next
-        PlotReports.Begin(document, rulers)
-        PlotReports.WriteTable(labels.T, "", {"", "N", "Minimum", "Maximum"}, table, document, rulers)
+        Dim report As New PlotTableReport()
+        report.WriteTable(labels.T, "", {"", "N", "Minimum", "Maximum"}, table)
         Dim plotCount As Integer = 0
         Dim fileNames() As String = Nothing
         ColorFillResolver.CreateContourPlot(FENBEFEN.Enums._ContourSubType.Plot, values(1).Count - 1, values(1).ToArray(), values(2).ToArray(), values(3).ToArray(), labels, plotCount, fileNames, PlotCell + 1, PlotCell, cells, panel)
-        PlotReports.WritePictures(labels.T, plotCount, fileNames, sectionCount, rulers, sections, document)
-        PlotReports.Finish(panel, document)
-Done:
-        Cursor.Current = Cursors.Default
-        Exit Sub
-Failed:
-        Cursor.Current = Cursors.Default
-        StringSplitter.ShowFatalError()
-        Resume Done
+        report.WritePictures(labels.T, plotCount, fileNames)
+        report.Finish(panel)
     End Sub
 
 End Class

@@ -12,18 +12,13 @@ Friend NotInheritable Class EquivalenceReport
     Private Const PlotCell As Integer = 3
 
     Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-        Dim document As ReportTypes.HeType
-        Dim rulers() As ReportTypes.RulerType = Nothing
-        Dim sections() As ReportTypes.SectionListType = Nothing
-        Dim sectionCount As Integer
-        Cursor.Current = Cursors.WaitCursor
-        On Error GoTo Failed
+        Dim settings() As ReportTypes.CellRecord = cells, owner As FENBEFEN.PanelFrm = panel
+        PlotTableReport.Run(Sub() Chart(settings, owner))
+    End Sub
+
+    Private Sub Chart(ByVal cells() As ReportTypes.CellRecord, ByVal panel As FENBEFEN.PanelFrm)
+        If PlotTableReport.Variables(cells(CategoryCell).Values(0), 997236) Is Nothing Then Exit Sub
         Dim categories As New PlotGroups(cells(CategoryCell).Values(0))
-        If Not categories.Given Then
-            Cursor.Current = Cursors.Default
-            MsgBox(StringTable.GetString(997236))
-            Exit Sub
-        End If
         Dim counts() As Double = PlotGroups.CategoryCounts(categories, cells(CountCell).Values(0))
         Dim total As Double = counts.Sum()
         Dim pie As ScatterPlots.PieChartInType
@@ -40,8 +35,8 @@ Friend NotInheritable Class EquivalenceReport
             pie.XYData(group).Y = counts(group)
             table.Add({pie.SPL.GroupName(group), counts(group), 100 * counts(group) / total})
         Next
-        PlotReports.Begin(document, rulers)
-        PlotReports.WriteTable(categories.Title, "", {"", "Count", "Percent"}, table, document, rulers)
+        Dim report As New PlotTableReport()
+        report.WriteTable(categories.Title, "", {"", "Count", "Percent"}, table)
         Dim plotCount As Integer = 0
         Dim fileNames() As String = Nothing
         Dim settings As String = CStr(cells(PlotCell).Values(0))
@@ -56,15 +51,8 @@ Friend NotInheritable Class EquivalenceReport
         chart.NumOrder = 8
         chart.Order = Enumerable.Range(0, 9).ToArray()
         PieChartRenderer.GeneratePieChart(pie, chart, New System.ComponentModel.BackgroundWorker)
-        PlotReports.WritePictures(categories.Title, plotCount, fileNames, sectionCount, rulers, sections, document)
-        PlotReports.Finish(panel, document)
-Done:
-        Cursor.Current = Cursors.Default
-        Exit Sub
-Failed:
-        Cursor.Current = Cursors.Default
-        StringSplitter.ShowFatalError()
-        Resume Done
+        report.WritePictures(categories.Title, plotCount, fileNames)
+        report.Finish(panel)
     End Sub
 
 End Class

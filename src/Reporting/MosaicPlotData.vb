@@ -15,36 +15,19 @@ Friend NotInheritable Class MosaicPlotData
     Private Const PlotCell As Integer = 4
 
     Friend Sub Generate(ByVal formType As FENBEFEN.Enums._FormType, ByVal formOption As ReportWriter4.FormOption, ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-        Cursor.Current = Cursors.WaitCursor
-        On Error GoTo Failed
-        Dim first As New PlotGroups(cells(FirstCell).Values(0)), second As New PlotGroups(cells(SecondCell).Values(0))
-        If Not first.Given OrElse Not second.Given Then
-            Cursor.Current = Cursors.Default
-            MsgBox(StringTable.GetString(997236))
-            Exit Sub
-        End If
-        Plot(first, second, cells, panel)
-Done:
-        Cursor.Current = Cursors.Default
-        Exit Sub
-Failed:
-        Cursor.Current = Cursors.Default
-        StringSplitter.ShowFatalError()
-        Resume Done
+        Dim settings() As ReportTypes.CellRecord = cells, owner As FENBEFEN.PanelFrm = panel
+        PlotTableReport.Run(Sub() Plot(settings, owner))
     End Sub
 
-    Private Sub Plot(ByVal first As PlotGroups, ByVal second As PlotGroups, ByVal cells() As ReportTypes.CellRecord, ByVal panel As FENBEFEN.PanelFrm)
-        Dim document As ReportTypes.HeType
-        Dim rulers() As ReportTypes.RulerType = Nothing
-        Dim sections() As ReportTypes.SectionListType = Nothing
-        Dim sectionCount, count As Integer
-        Dim countVariables() As Factors.FactorType = Nothing
-        CellWriter.ReadVariables(CStr(If(cells(CountCell).Values(0), "")), 0, 0, count, countVariables)
+    Private Sub Plot(ByVal cells() As ReportTypes.CellRecord, ByVal panel As FENBEFEN.PanelFrm)
+        If PlotTableReport.Variables(cells(FirstCell).Values(0), 997236) Is Nothing OrElse PlotTableReport.Variables(cells(SecondCell).Values(0), 997236) Is Nothing Then Exit Sub
+        Dim first As New PlotGroups(cells(FirstCell).Values(0)), second As New PlotGroups(cells(SecondCell).Values(0))
+        Dim countVariable As Factors.FactorType = PlotGroups.Column(cells(CountCell).Values(0))
         Dim counts(first.Count, second.Count) As Double
         For row As Integer = 1 To CellWriter.GetCount()
             If Not FilterEngine.IsRowAllowed(row) Then Continue For
             Dim i As Integer = first.GroupOf(row), j As Integer = second.GroupOf(row)
-            Dim size As Double? = If(count > 0, PlotGroups.ValueAt(countVariables(1), row), 1)
+            Dim size As Double? = If(countVariable.Var.VarNo > 0, PlotGroups.ValueAt(countVariable, row), 1)
             If i > 0 AndAlso j > 0 AndAlso size IsNot Nothing Then counts(i, j) += size.Value
         Next
         Dim totals(first.Count) As Double
@@ -67,8 +50,8 @@ Failed:
         sp.NumGroups = second.Count
         sp.GroupName = second.Names()
         sp.EditInteractive = CInt(cells(PlotCell + 1).Values(0))
-        PlotReports.Begin(document, rulers)
-        PlotReports.WriteTable(sp.Labels.T, "", {"", "Count", "Percent of all", "Percent of " & first.Title}, table, document, rulers)
+        Dim report As New PlotTableReport()
+        report.WriteTable(sp.Labels.T, "", {"", "Count", "Percent of all", "Percent of " & first.Title}, table)
         Dim plotCount As Integer = 0
         Dim fileNames() As String = Nothing
         Dim settings As String = CStr(cells(PlotCell).Values(0))
@@ -76,8 +59,8 @@ Failed:
         PlotWriter2.EditSettings(AppContext.ActiveDocument.MosaicPlotFrm, AppContext.ActiveDocument.MosaicPlotFrm.MosaicSetup, sp, Nothing, settings)
         cells(PlotCell).Values(0) = settings
         DrawMosaic(sp, counts, totals, total)
-        PlotReports.WritePictures(sp.Labels.T, plotCount, fileNames, sectionCount, rulers, sections, document)
-        PlotReports.Finish(panel, document)
+        report.WritePictures(sp.Labels.T, plotCount, fileNames)
+        report.Finish(panel)
     End Sub
 
     ''' <summary>

@@ -12,13 +12,18 @@ Friend NotInheritable Class PlotGroups
 
     ''' <summary>The group variable typed on the panel (none when spec names no variable).</summary>
     Sub New(ByVal spec As Object)
+        _breaks.MaxBreaks = 1
+        _factors(1).Varin = Column(spec).Var.VarNo
+        ColumnWriter.LBreaks(_breaks, _factors, _levels, False, False, 0)
+    End Sub
+
+    ''' <summary>The first variable a panel cell names; where it names none, one whose cells all read missing.</summary>
+    Shared Function Column(ByVal spec As Object) As Factors.FactorType
         Dim count As Integer
         Dim found() As Factors.FactorType = Nothing
         CellWriter.ReadVariables(CStr(If(spec, "")), 0, 0, count, found)
-        _breaks.MaxBreaks = 1
-        If count > 0 Then _factors(1).Varin = found(1).Var.VarNo
-        ColumnWriter.LBreaks(_breaks, _factors, _levels, False, False, 0)
-    End Sub
+        Return If(count > 0, found(1), New Factors.FactorType)
+    End Function
 
     ''' <summary>True when the panel names a group variable.</summary>
     ReadOnly Property Given As Boolean
@@ -74,14 +79,12 @@ Friend NotInheritable Class PlotGroups
     ''' when countSpec names a count variable (rows missing a count left out).
     ''' </summary>
     Shared Function CategoryCounts(ByVal groups As PlotGroups, ByVal countSpec As Object) As Double()
-        Dim count As Integer
-        Dim counts() As Factors.FactorType = Nothing
-        CellWriter.ReadVariables(CStr(If(countSpec, "")), 0, 0, count, counts)
+        Dim counts As Factors.FactorType = Column(countSpec)
         Dim sizes(groups.Count) As Double
         For row As Integer = 1 To CellWriter.GetCount()
             If Not FilterEngine.IsRowAllowed(row) Then Continue For
             Dim group As Integer = groups.GroupOf(row)
-            Dim size As Double? = If(count > 0, ValueAt(counts(1), row), 1)
+            Dim size As Double? = If(counts.Var.VarNo > 0, ValueAt(counts, row), 1)
             If group > 0 AndAlso size IsNot Nothing Then sizes(group) += size.Value
         Next
         Return sizes

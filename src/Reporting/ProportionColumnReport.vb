@@ -13,34 +13,17 @@ Friend NotInheritable Class ProportionColumnReport
     Private Const PlotCell As Integer = 3
 
     Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-        Dim count As Integer
-        Dim variables() As Factors.FactorType = Nothing
-        Cursor.Current = Cursors.WaitCursor
-        On Error GoTo Failed
-        CellWriter.ReadVariables(CStr(cells(VariablesCell).Values(0)), 0, 0, count, variables)
-        If count < 1 Then
-            Cursor.Current = Cursors.Default
-            MsgBox(StringTable.GetString(997236))
-            Exit Sub
-        End If
-        LagPlots(count, variables, Math.Max(1, CInt(MathHelper.ReadDouble(cells(LagsCell).Values(0)))), cells, panel)
-Done:
-        Cursor.Current = Cursors.Default
-        Exit Sub
-Failed:
-        Cursor.Current = Cursors.Default
-        StringSplitter.ShowFatalError()
-        Resume Done
+        Dim settings() As ReportTypes.CellRecord = cells, owner As FENBEFEN.PanelFrm = panel
+        PlotTableReport.Run(Sub() LagPlots(settings, owner))
     End Sub
 
-    Private Sub LagPlots(ByVal count As Integer, ByVal variables() As Factors.FactorType, ByVal lags As Integer, ByVal cells() As ReportTypes.CellRecord, ByVal panel As FENBEFEN.PanelFrm)
-        Dim document As ReportTypes.HeType
-        Dim rulers() As ReportTypes.RulerType = Nothing
-        Dim sections() As ReportTypes.SectionListType = Nothing
-        Dim sectionCount As Integer
+    Private Sub LagPlots(ByVal cells() As ReportTypes.CellRecord, ByVal panel As FENBEFEN.PanelFrm)
+        Dim variables() As Factors.FactorType = PlotTableReport.Variables(cells(VariablesCell).Values(0), 997236)
+        If variables Is Nothing Then Exit Sub
+        Dim lags As Integer = Math.Max(1, CInt(MathHelper.ReadDouble(cells(LagsCell).Values(0))))
         Dim settings As String = CStr(cells(PlotCell).Values(0))
-        PlotReports.Begin(document, rulers)
-        For v As Integer = 1 To count
+        Dim report As New PlotTableReport()
+        For v As Integer = 1 To variables.Length - 1
             Dim name As String = ColumnWriter.FormatFactor(variables(v), 0, 0)
             Dim series As New List(Of Double)
             For row As Integer = 1 To CellWriter.GetCount()
@@ -72,11 +55,11 @@ Failed:
                 sp.EditInteractive = CInt(cells(PlotCell + 1).Values(0))
                 PlotWriter2.WritePlot(sp, points, plotCount, fileNames, settings, panel)
             Next
-            PlotReports.WriteTable(name, "", {"Lag", "Pairs", "Autocorrelation"}, table, document, rulers)
-            PlotReports.WritePictures(name, plotCount, fileNames, sectionCount, rulers, sections, document)
+            report.WriteTable(name, "", {"Lag", "Pairs", "Autocorrelation"}, table)
+            report.WritePictures(name, plotCount, fileNames)
         Next
         cells(PlotCell).Values(0) = settings
-        PlotReports.Finish(panel, document)
+        report.Finish(panel)
     End Sub
 
     Private Const Missing As Double = -1.7E+308

@@ -14,37 +14,19 @@ Friend NotInheritable Class RankReportWriter
     Private Const PlotCell As Integer = 4
 
     Friend Sub WriteReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-        Dim yCount, xCount As Integer
-        Dim yVariables() As Factors.FactorType = Nothing, xVariables() As Factors.FactorType = Nothing
-        Cursor.Current = Cursors.WaitCursor
-        On Error GoTo Failed
-        CellWriter.ReadVariables(CStr(cells(YCell).Values(0)), 0, 0, yCount, yVariables)
-        CellWriter.ReadVariables(CStr(cells(XCell).Values(0)), 0, 0, xCount, xVariables)
-        If yCount < 1 OrElse xCount < 1 Then
-            Cursor.Current = Cursors.Default
-            MsgBox(StringTable.GetString(If(yCount < 1, 997236, 997382)))
-            Exit Sub
-        End If
-        Plots(yCount, yVariables, xVariables(1), cells, panel)
-Done:
-        Cursor.Current = Cursors.Default
-        Exit Sub
-Failed:
-        Cursor.Current = Cursors.Default
-        StringSplitter.ShowFatalError()
-        Resume Done
+        Dim settings() As ReportTypes.CellRecord = cells, owner As FENBEFEN.PanelFrm = panel
+        PlotTableReport.Run(Sub() Plots(settings, owner))
     End Sub
 
-    Private Sub Plots(ByVal yCount As Integer, ByVal yVariables() As Factors.FactorType, ByVal xVariable As Factors.FactorType, ByVal cells() As ReportTypes.CellRecord, ByVal panel As FENBEFEN.PanelFrm)
-        Dim document As ReportTypes.HeType
-        Dim rulers() As ReportTypes.RulerType = Nothing
-        Dim sections() As ReportTypes.SectionListType = Nothing
-        Dim sectionCount As Integer
+    Private Sub Plots(ByVal cells() As ReportTypes.CellRecord, ByVal panel As FENBEFEN.PanelFrm)
+        Dim yVariables() As Factors.FactorType = PlotTableReport.Variables(cells(YCell).Values(0), 997236)
+        If yVariables Is Nothing OrElse PlotTableReport.Variables(cells(XCell).Values(0), 997382) Is Nothing Then Exit Sub
+        Dim xVariable As Factors.FactorType = PlotGroups.Column(cells(XCell).Values(0))
         Dim groups As New PlotGroups(cells(GroupCell).Values(0))
         Dim settings As String = CStr(cells(PlotCell).Values(0))
         Dim xName As String = ColumnWriter.FormatFactor(xVariable, 0, 0)
-        PlotReports.Begin(document, rulers)
-        For v As Integer = 1 To yCount
+        Dim report As New PlotTableReport()
+        For v As Integer = 1 To yVariables.Length - 1
             Dim yName As String = ColumnWriter.FormatFactor(yVariables(v), 0, 0)
             Dim points As New List(Of ScatterPlots.PlotArrayType) From {Nothing}
             For row As Integer = 1 To CellWriter.GetCount()
@@ -63,14 +45,14 @@ Failed:
             sp.GroupName = If(groups.Given, groups.Names(), {"", ""})
             sp.NumRows = points.Count - 1
             sp.EditInteractive = CInt(cells(PlotCell + 1).Values(0))
-            PlotReports.WriteTable(yName, xName, {"", "N", "X minimum", "X maximum", "Y minimum", "Y maximum"}, RangeRows(sp, points), document, rulers)
+            report.WriteTable(yName, xName, {"", "N", "X minimum", "X maximum", "Y minimum", "Y maximum"}, RangeRows(sp, points))
             Dim plotCount As Integer = 0
             Dim fileNames() As String = Nothing
             PlotWriter2.WritePlot(sp, points.ToArray(), plotCount, fileNames, settings, panel)
-            PlotReports.WritePictures(yName, plotCount, fileNames, sectionCount, rulers, sections, document)
+            report.WritePictures(yName, plotCount, fileNames)
         Next
         cells(PlotCell).Values(0) = settings
-        PlotReports.Finish(panel, document)
+        report.Finish(panel)
     End Sub
 
     ''' <summary>A row a group of the points (from index 1): its name, count and X and Y ranges.</summary>

@@ -13,35 +13,17 @@ Friend NotInheritable Class TrendTestReport
     Private Const PlotCell As Integer = 3
 
     Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-        Dim count As Integer
-        Dim variables() As Factors.FactorType = Nothing
-        Cursor.Current = Cursors.WaitCursor
-        On Error GoTo Failed
-        CellWriter.ReadVariables(CStr(cells(VariablesCell).Values(0)), 0, 0, count, variables)
-        If count < 1 Then
-            Cursor.Current = Cursors.Default
-            MsgBox(StringTable.GetString(997236))
-            Exit Sub
-        End If
-        Histograms(count, variables, cells, panel)
-Done:
-        Cursor.Current = Cursors.Default
-        Exit Sub
-Failed:
-        Cursor.Current = Cursors.Default
-        StringSplitter.ShowFatalError()
-        Resume Done
+        Dim settings() As ReportTypes.CellRecord = cells, owner As FENBEFEN.PanelFrm = panel
+        PlotTableReport.Run(Sub() Histograms(settings, owner))
     End Sub
 
-    Private Sub Histograms(ByVal count As Integer, ByVal variables() As Factors.FactorType, ByVal cells() As ReportTypes.CellRecord, ByVal panel As FENBEFEN.PanelFrm)
-        Dim document As ReportTypes.HeType
-        Dim rulers() As ReportTypes.RulerType = Nothing
-        Dim sections() As ReportTypes.SectionListType = Nothing
-        Dim sectionCount As Integer
+    Private Sub Histograms(ByVal cells() As ReportTypes.CellRecord, ByVal panel As FENBEFEN.PanelFrm)
+        Dim variables() As Factors.FactorType = PlotTableReport.Variables(cells(VariablesCell).Values(0), 997236)
+        If variables Is Nothing Then Exit Sub
         Dim groups As New PlotGroups(cells(GroupCell).Values(0))
         Dim settings As String = CStr(cells(PlotCell).Values(0))
-        PlotReports.Begin(document, rulers)
-        For v As Integer = 1 To count
+        Dim report As New PlotTableReport()
+        For v As Integer = 1 To variables.Length - 1
             Dim name As String = ColumnWriter.FormatFactor(variables(v), 0, 0)
             For group As Integer = If(groups.Given, 1, 0) To groups.Count
                 Dim values As New List(Of Double)
@@ -58,16 +40,16 @@ Failed:
                     table.Add({edges(bin - 1), edges(bin), counts(bin), 100 * counts(bin) / values.Count})
                 Next
                 Dim subtitle As String = If(groups.Given, groups.Title & " = " & groups.Name(group), "")
-                PlotReports.WriteTable(name, subtitle, {"From", "To", "Count", "Percent"}, table, document, rulers)
+                report.WriteTable(name, subtitle, {"From", "To", "Count", "Percent"}, table)
                 Dim plotCount As Integer = 0
                 Dim fileNames() As String = Nothing
                 Dim column() As Double = {0.0}.Concat(values).ToArray()
                 PlotRenderer.CreateHistogram("", settings, CInt(cells(PlotCell + 1).Values(0)), 0, plotCount, fileNames, values.Count, column, Trim(name & " " & subtitle), name, panel)
-                PlotReports.WritePictures(name, plotCount, fileNames, sectionCount, rulers, sections, document)
+                report.WritePictures(name, plotCount, fileNames)
             Next
         Next
         cells(PlotCell).Values(0) = settings
-        PlotReports.Finish(panel, document)
+        report.Finish(panel)
     End Sub
 
 End Class
