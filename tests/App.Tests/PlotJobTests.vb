@@ -21,6 +21,11 @@ Public Class PlotJobTests
         Return String.Join(StringTable.GetString(327389), cells)
     End Function
 
+    ''' <summary>The name the program gives the variable of column k (other tests name some columns).</summary>
+    Private Shared Function Name(ByVal k As Integer) As String
+        Return CellWriter.ComputeLimit(0, 0, 0, k)
+    End Function
+
     ' Group a: 1 to 9 and 30 (quartiles 2.75 and 8.25, inner fence 16.5, so the upper whisker ends
     ' at 9); group b: 2, 4, 6, 8 (quartiles 2.5 and 7.5).
     Private Shared ReadOnly OneFactor()() As String = {({"1", "a"}), ({"2", "a"}), ({"3", "a"}), ({"4", "a"}), ({"5", "a"}), ({"6", "a"}), ({"7", "a"}), ({"8", "a"}), ({"9", "a"}), ({"30", "a"}), ({"2", "b"}), ({"4", "b"}), ({"6", "b"}), ({"8", "b"})}
@@ -95,8 +100,8 @@ Public Class PlotJobTests
     Public Sub ChartsOfGroupMeans(ByVal id As Integer, ByVal item As String)
         Dim groups()() As String = {({"2", "a"}), ({"4", "a"}), ({"6", "a"}), ({"1", "b"}), ({"3", "b"}), ({"5", "b"}), ({"7", "b"})}
         Dim report = Run(id, item, groups, 1, "1", 2, "2")
-        Assert.Contains(Line("a", "C1", 3, 4, 2, 2 / Math.Sqrt(3)), report)
-        Assert.Contains(Line("b", "C1", 4, 4, Math.Sqrt(20 / 3), Math.Sqrt(20 / 3) / 2), report)
+        Assert.Contains(Line("a", Name(1), 3, 4, 2, 2 / Math.Sqrt(3)), report)
+        Assert.Contains(Line("b", Name(1), 4, 4, Math.Sqrt(20 / 3), Math.Sqrt(20 / 3) / 2), report)
     End Sub
 
     ''' <summary>Bars (109) and lines (119) of the values typed, a category a row named by its label.</summary>
@@ -106,8 +111,8 @@ Public Class PlotJobTests
     Public Sub ChartsOfTypedValues(ByVal id As Integer, ByVal item As String)
         Dim rows()() As String = {({"north", "12", "3.5"}), ({"south", "7", "9"})}
         Dim report = Run(id, item, rows, 1, "2 3", 2, "1")
-        Assert.Contains(Line("north", "C2", 12), report)
-        Assert.Contains(Line("south", "C3", 9), report)
+        Assert.Contains(Line("north", Name(2), 12), report)
+        Assert.Contains(Line("south", Name(3), 9), report)
     End Sub
 
     ''' <summary>
@@ -149,8 +154,8 @@ Public Class PlotJobTests
     Public Sub ContourPlotSpansTheRangesOfItsVariables()
         Dim rows()() As String = {({"1", "1", "3"}), ({"2", "1", "5"}), ({"1", "2", "4"}), ({"2", "2", "9"})}
         Dim report = Run(75, "P_075_ContourPlot", rows, 1, "1", 2, "2", 3, "3")
-        Assert.Contains(Line("C1", 4, 1, 2), report)
-        Assert.Contains(Line("C3", 4, 3, 9), report)
+        Assert.Contains(Line(Name(1), 4, 1, 2), report)
+        Assert.Contains(Line(Name(3), 4, 3, 9), report)
     End Sub
 
     ''' <summary>Scatter plot (81): the points of each group and their ranges.</summary>
