@@ -215,41 +215,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 63.</summary>
-    Friend NotInheritable Class ChartBuilder5
-        Friend Sub RenderReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ChartBuilder5) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedures 74, 76, 79, 82, 88, 110, 111, 112, 113, 114, 115, 116, 117, 176, 391, 392.</summary>
-    Friend NotInheritable Class AnovaReport
-        Friend Sub RunAnalysis(ByVal formType As FENBEFEN.Enums._FormType, ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (AnovaReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 75.</summary>
-    Friend NotInheritable Class ContourPlotter
-        Friend Sub PlotContour(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ContourPlotter) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 78.</summary>
-    Friend NotInheritable Class TrendTestReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (TrendTestReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 81.</summary>
-    Friend NotInheritable Class RankReportWriter
-        Friend Sub WriteReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (RankReportWriter) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 83.</summary>
     Friend NotInheritable Class ScatterPlotReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -261,20 +226,6 @@ Namespace Reporting
     Friend NotInheritable Class ReportBuilder3
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder3) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedures 87, 109, 118, 119.</summary>
-    Friend NotInheritable Class BoxPlotExporter
-        Friend Sub BuildBoxPlot(ByVal formType As FENBEFEN.Enums._FormType, ByVal formOption As ReportWriter4.FormOption, ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (BoxPlotExporter) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 89.</summary>
-    Friend NotInheritable Class EquivalenceReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (EquivalenceReport) is not in this build")
         End Sub
     End Class
 
@@ -359,13 +310,6 @@ Namespace Reporting
     Friend NotInheritable Class HotellingReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (HotellingReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 120.</summary>
-    Friend NotInheritable Class MosaicPlotData
-        Friend Sub Generate(ByVal formType As FENBEFEN.Enums._FormType, ByVal formOption As ReportWriter4.FormOption, ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (MosaicPlotData) is not in this build")
         End Sub
     End Class
 
@@ -544,13 +488,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 333.</summary>
-    Friend NotInheritable Class ProportionColumnReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ProportionColumnReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedures 340, 341, 342, 343, 344, 345, 346, 347, 348.</summary>
     Friend NotInheritable Class PrecisionReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -569,13 +506,6 @@ Namespace Reporting
     Friend NotInheritable Class InflatedPoissonReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (InflatedPoissonReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedures 387, 388.</summary>
-    Friend NotInheritable Class CoincidenceReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (CoincidenceReport) is not in this build")
         End Sub
     End Class
 

@@ -44,7 +44,7 @@ Namespace Reporting
                         lines(6) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                     End With
                 Case 176
-                    Throw New NotImplementedException("layout 176 (CommentRecordParser) is not in this build")
+                    PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonHistogram1_81, False, False, text, count, lines, calculator)
                 Case 177
                     Throw New NotImplementedException("layout 177 (CommentRecordParser) is not in this build")
                 Case 178
