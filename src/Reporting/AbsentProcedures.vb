@@ -215,13 +215,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 83.</summary>
-    Friend NotInheritable Class ScatterPlotReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ScatterPlotReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 84.</summary>
     Friend NotInheritable Class ReportBuilder3
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

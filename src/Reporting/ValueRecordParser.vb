@@ -17,7 +17,27 @@ Namespace Reporting
                 Case 82
                     PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonDensityPlot1_63, False, False, text, count, lines, calculator)
                 Case 83
-                    Throw New NotImplementedException("layout 83 (ValueRecordParser) is not in this build")
+                    ' Probit analysis: the cells ScatterPlotReport reads.
+                    text = "Variables"
+                    count = 16
+                    ReDim lines(count)
+                    With calculator
+                        .Push(160, 200)
+                        lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Dose variable", "", 0)
+                        lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Responders variable", "", 0)
+                        lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Subjects variable", "", 0)
+                        lines(4) = .BuildCheckBox("Log10 dose", 1, 0)
+                        lines(5) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Percents", "1 5 10 25 50 75 90 95 99", 0, 0, 240)
+                        lines(6) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Alpha", "0.05", 0, 0, 110)
+                        lines(7) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Decimals", "4", 0, 0, 110)
+                        .Push(110, 110)
+                        lines(10) = .BuildCheckBox("Estimates", 1, 0)
+                        lines(11) = .BuildCheckBox("Goodness of fit", 1, 0)
+                        lines(12) = .BuildCheckBox("Effective doses", 1, 0)
+                        lines(13) = .BuildCheckBox("Observed and expected", 1, 0)
+                        lines(14) = .BuildCheckBox("Plot", 1, 0)
+                        lines(15) = .LinePlotCommand(PlotWriter.ChartState.Standard, 16, lines)
+                    End With
                 Case 84
                     Throw New NotImplementedException("layout 84 (ValueRecordParser) is not in this build")
                 Case 85

@@ -307,4 +307,30 @@ Public Class SurvivalTests
         ReportRun.AssertShows(report, -17.609128, 0.000001)
     End Sub
 
+    ''' <summary>
+    ''' Probit analysis (83) of 2, 5, 10, 15 and 19 responders of 20 at doses 1 to 16 on the
+    ''' log10 scale; the likelihood, maximized independently (Nelder-Mead), peaks at a =
+    ''' -1.369207, b = 2.347556, log likelihood -46.982128, deviance 0.307629 on 3 DF; the
+    ''' expected-information SE of b 0.400675; ED50 = 10^(-a / b) = 3.830431 with Fieller's 95%
+    ''' limits 2.827016 and 5.166452.
+    ''' </summary>
+    <Fact>
+    Public Sub ProbitAnalysis()
+        Dim rows()() As String = {({"1", "2", "20"}), ({"2", "5", "20"}), ({"4", "10", "20"}), ({"8", "15", "20"}), ({"16", "19", "20"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_083_Probit_1, 83,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(2).Text = "2"
+                p.Textbox1(3).Text = "3"
+                p.Combobox1(7).Text = "6"
+            End Sub)
+        ReportRun.AssertShows(report, -1.369207, 0.000001)
+        ReportRun.AssertShows(report, 2.347556, 0.000001)
+        ReportRun.AssertShows(report, 0.400675, 0.000001)
+        ReportRun.AssertShows(report, 0.307629, 0.000001)
+        ReportRun.AssertShows(report, 3.830431, 0.000001)
+        ReportRun.AssertShows(report, 2.827016, 0.000001)
+        ReportRun.AssertShows(report, 5.166452, 0.000001)
+    End Sub
+
 End Class
