@@ -348,13 +348,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 263.</summary>
-    Friend NotInheritable Class SurvivalReportWriter
-        Friend Sub WriteReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (SurvivalReportWriter) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 282.</summary>
     Friend NotInheritable Class PieChartReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

@@ -40,7 +40,32 @@ Namespace Reporting
                         lines(25) = .BuildCheckBox("Each group", 1, 0)
                     End With
                 Case 263
-                    Throw New NotImplementedException("layout 263 (ImageRecordParser) is not in this build")
+                    ' Regression of non-detects: the life regression's cells (layout 103) that
+                    ' ScatterPlotBuilder2 reads, the detection code standing for a failure (156) and
+                    ' the non-detect code for left censoring (158); the distribution list (160)
+                    ' keeps its default, the lognormal.
+                    text = "Variables"
+                    count = 212
+                    ReDim lines(count)
+                    With calculator
+                        .Push(190, 110)
+                        lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Response variable", "", 0, 240)
+                        lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Detected variable", "", 0, 240)
+                        lines(156) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Detected code", "1", 0, 0)
+                        lines(158) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Non-detect code", "0", 0, 0)
+                        lines(4) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Covariates", "", 0, 2, 385)
+                        lines(5) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Frequency variable", "", 0, 240)
+                        lines(160) = .BuildNumberedButton(FENBEFEN.Enums._ButtonType.List_1, "Distribution", 5, 279, 0, 130)
+                        lines(8) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Alpha", "0.05", 0, 0)
+                        lines(12) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Maximum iterations", "50", 0, 0)
+                        lines(13) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Relative change", "0.00001", 0, 0)
+                        lines(18) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Decimals", "4", 0, 0)
+                        .Push(110, 110)
+                        lines(66) = .BuildCheckBox("Data summary", 1, 0)
+                        lines(59) = .BuildCheckBox("Estimates", 1, 0)
+                        lines(68) = .BuildCheckBox("Percentiles", 0, 0)
+                        lines(60) = .BuildCheckBox("Residuals", 0, 0)
+                    End With
             End Select
         End Sub
     End Module

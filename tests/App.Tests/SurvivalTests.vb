@@ -333,4 +333,28 @@ Public Class SurvivalTests
         ReportRun.AssertShows(report, 5.166452, 0.000001)
     End Sub
 
+    ''' <summary>
+    ''' Regression of non-detects (263): log response on x with the first two values below the
+    ''' detection limit 2 (code 0), lognormal; the likelihood (normal density of the detected
+    ''' logs, normal probability below log 2 for the non-detects), maximized independently
+    ''' (Nelder-Mead), peaks at intercept 0.184917, slope 0.263176, scale 0.073980, log
+    ''' likelihood 6.316272.
+    ''' </summary>
+    <Fact>
+    Public Sub RegressionOfNonDetects()
+        Dim rows()() As String = {({"2", "1", "0"}), ({"2", "2", "0"}), ({"2.9", "3", "1"}), ({"3.6", "4", "1"}), ({"4.1", "5", "1"}), ({"6.3", "6", "1"}), ({"7.0", "7", "1"}), ({"10.2", "8", "1"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_263_NonDetReg1, 263,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(4).Text = "2"
+                p.Textbox1(3).Text = "3"
+                p.Textbox1(5).Text = ""
+                p.Combobox1(18).Text = "6"
+            End Sub)
+        ReportRun.AssertShows(report, 0.184917, 0.00001)
+        ReportRun.AssertShows(report, 0.263176, 0.00001)
+        ReportRun.AssertShows(report, 0.07398, 0.00001)
+        ReportRun.AssertShows(report, 6.316272, 0.00001)
+    End Sub
+
 End Class
