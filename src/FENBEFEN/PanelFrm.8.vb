@@ -80,9 +80,7 @@ Partial Public NotInheritable Class PanelFrm
                     System.Windows.Forms.Application.DoEvents()
 
                     ' This disables the form's controls for the run. SetEnabledState(Me, True,
-                    ' True) further down undoes it. Anything that throws between here and there
-                    ' leaves the method before the re-enable, the EndRun call and the state
-                    ' resets.
+                    ' True) further down undoes it.
                     SetEnabledState(Me, False, True)
 
                     ' The id, usage record and saved panel state are stored before the builder
@@ -120,6 +118,9 @@ Partial Public NotInheritable Class PanelFrm
                     ' it still passes through the note and reset steps below. Several builders
                     ' serve more than one id, and ProcIdNum is the only thing that tells those ids
                     ' apart.
+                    ' An error that a class lets out is shown as the builders show theirs, and the
+                    ' run still ends below, so that this and the other panels can run again.
+                    Try
                     Select Case ProcIdNum
 
                         Case 1
@@ -1104,6 +1105,9 @@ Partial Public NotInheritable Class PanelFrm
                             BoxPlotDataBuilder.BuildModel(ProcIdNum, ControlDefs, Me)
 
                     End Select
+                    Catch
+                        Reporting.StringSplitter.ShowFatalError()
+                    End Try
 
                     ' Branch order sets precedence: SuppressAllOutput wins over NoVarOverlaps.
                     ' CalculationsOnly decides whether pages are refreshed, and it alone chooses

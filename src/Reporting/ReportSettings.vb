@@ -77,10 +77,10 @@ Module ReportSettings
             End Get
         End Property
 
-        ''' <summary>The expiry date as an OLE Automation date.</summary>
+        ''' <summary>The expiry date as an OLE Automation date: the trial ends today (no days left).</summary>
         Public ReadOnly Property ExpirationDate As Double
             Get
-                Return 0
+                Return Date.Today.ToOADate()
             End Get
         End Property
 

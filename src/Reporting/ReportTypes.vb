@@ -96,7 +96,6 @@ Partial Module ReportTypes
         Public Book As Integer
         Public ButtonCaption As String
         Public ButtonName As String
-        Public CallingVariableName As Integer
         Public Caption As String
         Public chartsubtype As Integer
         Public CheckBoxIndex As Integer
@@ -156,8 +155,6 @@ Partial Module ReportTypes
         Public NoInt As Integer
         Public Number As Integer
         Public PageIndex As Integer
-        Public PanelIndex As Integer
-        Public PanelNum As Integer
         Public Param1 As Integer
         Public Param2 As Integer
         Public Param3 As Integer
@@ -191,7 +188,6 @@ Partial Module ReportTypes
         Public ShowRadiusPct As Integer
         Public Size As Integer
         Public SortOffset As Integer
-        Public SortOrder As Integer
         Public State As Integer
         Public StateCount As Integer
         Public States() As SeriesGroup
@@ -203,11 +199,7 @@ Partial Module ReportTypes
         Public TypeCode As Integer
         Public ValueCount As Integer
         Public Values() As Object
-        Public VarHint As String
         Public Variable_Watermark As String
-        Public VarID As Integer
-        Public VarIndex As Integer
-        Public VarTop As Integer
         Public Visible As Integer
         Public YVars As Integer
 
@@ -551,6 +543,49 @@ Partial Module ReportTypes
         Public ReadOnly Property ParentCopy As String
             Get
                 Return Caption
+            End Get
+        End Property
+        ' The panel lays a tab out again (PanelFrm.ArrangeControls) and marks the tab of a field that is
+        ' hidden or shown (SeriesBuilder) under these names: the type, the tab, the top, the place in
+        ' the tab, the state (-1 hidden), the caption and the size the layout measured the field with.
+        Public ReadOnly Property VarID As Integer
+            Get
+                Return TypeCode
+            End Get
+        End Property
+        Public ReadOnly Property PanelNum As Integer
+            Get
+                Return Rows
+            End Get
+        End Property
+        Public ReadOnly Property PanelIndex As Integer
+            Get
+                Return Rows
+            End Get
+        End Property
+        Public ReadOnly Property VarTop As Integer
+            Get
+                Return Columns
+            End Get
+        End Property
+        Public ReadOnly Property SortOrder As Integer
+            Get
+                Return Index
+            End Get
+        End Property
+        Public ReadOnly Property VarIndex As Integer
+            Get
+                Return State
+            End Get
+        End Property
+        Public ReadOnly Property VarHint As String
+            Get
+                Return Caption
+            End Get
+        End Property
+        Public ReadOnly Property CallingVariableName As Integer
+            Get
+                Return Decimals
             End Get
         End Property
     End Structure

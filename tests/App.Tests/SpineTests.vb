@@ -26,6 +26,47 @@ Public Class SpineTests
                 p.Textbox1(10).Text = ""
             End Sub)
         ReportRun.AssertShows(report, 0.6, 0.0000001)
+        ' The heading's trial notice shows the day the trial ends (today: no days left).
+        Assert.Contains(Date.Today.ToShortDateString(), report)
+    End Sub
+
+    ''' <summary>
+    ''' The Weibull fit's panel (102) lays its first tab out again when it is shown: each field
+    ''' where its type puts it, in the layout's order (the distribution below the variable).
+    ''' </summary>
+    <Fact>
+    Public Sub PanelLaidOutAgainWhenShownKeepsTheLayoutOrder()
+        MenuSetup.ShowPassForm()
+        AppContext.ActiveDocument.PassWindow.P_102_WeibullFit1b.PerformClick()
+        Dim panel As FENBEFEN.PanelFrm = ReportSettings.PanelForms(102)
+        Assert.True(panel.Textbox1(1).Top < panel.Combobox1(2).Top)
+        panel.Close()
+    End Sub
+
+    ''' <summary>
+    ''' An error that a procedure's class lets out (the mixed model, 288, is not in this build) is
+    ''' shown in a message box, and the run ends: the panel's menus come back for the next run.
+    ''' </summary>
+    <Fact>
+    Public Sub ErrorOutOfAProcedureClassIsShownAndTheRunEnds()
+        Dim shown As Integer = 0
+        AppContext.ActiveDocument.MainForm.Show()
+        MenuSetup.ShowPassForm()
+        AppContext.ActiveDocument.PassWindow.P_288_MixModGen.PerformClick()
+        Dim panel As FENBEFEN.PanelFrm = ReportSettings.PanelForms(288)
+        Using closer As New Timer With {.Interval = 500}
+            AddHandler closer.Tick, Sub()
+                                        Dim modal = Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList()
+                                        shown += modal.Count
+                                        modal.ForEach(Sub(f) f.Close())
+                                    End Sub
+            closer.Start()
+            panel.GetAboutMenu().PerformClick()
+        End Using
+        Assert.Equal(1, shown)
+        Assert.Equal(0, ReportSettings.ProcedureRunState)
+        Assert.True(panel.GetAboutMenu().Enabled)
+        panel.Close()
     End Sub
 
     <Fact>
