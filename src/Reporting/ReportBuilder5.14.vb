@@ -163,28 +163,36 @@ Partial Friend NotInheritable Class ReportBuilder5
                 ReportPrinter.WriteBlankLine(_header)
                 ' The column ruler replaces the title tab stops only after the titles are written.
                 ReportPrinter.ApplyTabStops(Ruler, _header)
-                ReportPrinter.Invoke("", 0, _
+                ' The standardized coefficient's column follows the standard error, and the power
+                ' at the test level closes the row, blank in the alternate layout.
+                ReportPrinter.WriteRow("", 0, _
                     StringTable.GetString(201726), 0, _
                     StringTable.GetString(128886), 0, _
+                    StringTable.GetString(1165093), 0, _
                     StringTable.GetString(899368), 0, _
                     "", 0, _
                     StringTable.GetString(800326), 0, _
+                    If(_isAlternate, "", StringTable.GetString(797452)), 0, _
                     _header)
 
-                ReportPrinter.Invoke(StringTable.GetString(830266), 0, _
+                ReportPrinter.WriteRow(StringTable.GetString(830266), 0, _
                     StringTable.GetString(821983), 0, _
                     StringTable.GetString(340974), 0, _
+                    StringTable.GetString(1165112), 0, _
                     StringTable.GetString(899391), 0, _
                     "", 0, _
                     StringTable.GetString(1164498), 0, _
+                    If(_isAlternate, "", StringTable.GetString(1165121)), 0, _
                     _header)
 
-                ReportPrinter.Invoke(StringTable.GetString(340341), 0, _
+                ReportPrinter.WriteRow(StringTable.GetString(340341), 0, _
                     StringTable.GetString(899406), 0, _
                     StringTable.GetString(899415), 0, _
+                    StringTable.GetString(821983), 0, _
                     StringTable.GetString(899426), 0, _
                     StringTable.GetString(817308), 0, _
                     _model.AlphaTestsStr & StringTable.GetString(898819), 0, _
+                    If(_isAlternate, "", StringTable.GetString(898812) & _model.AlphaTestsStr & StringTable.GetString(29085)), 0, _
                     _header)
 
                 ReportPrinter.ApplyFormatting(_header, 0, 0)
@@ -213,11 +221,13 @@ Partial Friend NotInheritable Class ReportBuilder5
             _rowValues(1) = _model.Mdl.XLab(_rowIndex)
             _rowValues(2) = ValueFormatter.FormatValue(_model.Mat.Beta(_rowIndex), _model.Fmt(1))
             _rowValues(3) = ValueFormatter.FormatValue(_model.Mat.SeBeta(_rowIndex), _model.Fmt(10))
-            _rowValues(4) = ValueFormatter.FormatValue(_model.Mat.TvBeta(_rowIndex), _model.Fmt(12))
-            _rowValues(5) = ValueFormatter.FormatValue(_model.Mat.TpBeta(_rowIndex), _model.Fmt(8))
-            _rowValues(6) = _labelText
+            _rowValues(4) = ValueFormatter.FormatValue(_model.Mat.StdBeta(_rowIndex), _model.Fmt(2))
+            _rowValues(5) = ValueFormatter.FormatValue(_model.Mat.TvBeta(_rowIndex), _model.Fmt(12))
+            _rowValues(6) = ValueFormatter.FormatValue(_model.Mat.TpBeta(_rowIndex), _model.Fmt(8))
+            _rowValues(7) = _labelText
+            _rowValues(8) = If(_isAlternate, "", ValueFormatter.FormatValue(_betaValue, _model.Fmt(8)))
 
-            ReportPrinter.WriteCellRow(6, _model.SkipChars, _rowValues, _sectionNumber, _header)
+            ReportPrinter.WriteCellRow(8, _model.SkipChars, _rowValues, _sectionNumber, _header)
 
             ' The table closes and a page break is checked when the page limit is reached or the
             ' last position is written; the reset also brings headings back for the next row.

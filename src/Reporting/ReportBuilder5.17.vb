@@ -181,8 +181,8 @@ Private Sub PrintResultsReport()
 End Sub
 
 ''' <summary>
-''' Writes the variance inflation table with a predictor label, VIF and 1 - 1/VIF for each
-''' predictor. There is no intercept row.
+''' Writes the variance inflation table with a predictor label, VIF, R-squared (1 - 1/VIF),
+''' 1 - R-squared and the inverse's diagonal for each predictor. There is no intercept row.
 ''' </summary>
 Private Sub BuildReport()
 
@@ -241,9 +241,9 @@ Private Sub BuildReport()
 
             ReportPrinter.ApplyTabStops(TitleRuler, _header)
 
-            ReportPrinter.WriteCells("", 0, StringTable.GetString(463147), 0, StringTable.GetString(650404), 0, _header)
-            ReportPrinter.WriteCells(StringTable.GetString(830266), 0, StringTable.GetString(851827), 0, StringTable.GetString(1165916), 0, _header)
-            ReportPrinter.WriteCells(StringTable.GetString(340341), 0, StringTable.GetString(817933), 0, StringTable.GetString(1165686), 0, _header)
+            ReportPrinter.Invoke("", 0, StringTable.GetString(463147), 0, StringTable.GetString(650404), 0, "", 0, StringTable.GetString(863924), 0, _header)
+            ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(851827), 0, StringTable.GetString(1165916), 0, "", 0, StringTable.GetString(1027440), 0, _header)
+            ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(817933), 0, StringTable.GetString(1165686), 0, StringTable.GetString(851871), 0, StringTable.GetString(1165929), 0, _header)
 
             ReportPrinter.ApplyFormatting(_header, 0, 0)
         End If
@@ -257,12 +257,15 @@ Private Sub BuildReport()
         _rowValues(2) = ValueFormatter.FormatValue(_model.Mat.vif(_rowIndex), _model.Fmt(8))
 
         ' A VIF at or below zero would divide by zero or give a meaningless value. For example,
-        ' VIF 4 gives 0.75.
+        ' VIF 4 gives R-squared 0.75 and 1 - R-squared 0.25; the last column is the diagonal of
+        ' the inverse.
         If _model.Mat.vif(_rowIndex) > 0.0# Then
             _rowValues(3) = ValueFormatter.FormatValue((1.0# - 1.0# / _model.Mat.vif(_rowIndex)), _model.Fmt(2))
+            _rowValues(4) = ValueFormatter.FormatValue(1.0# / _model.Mat.vif(_rowIndex), _model.Fmt(2))
         End If
+        _rowValues(5) = ValueFormatter.FormatValue(_model.Mat.InvDiag(_rowIndex), _model.Fmt(13))
 
-        ReportPrinter.WriteCellRow(3, _model.SkipChars, _rowValues, _sectionNumber, _header)
+        ReportPrinter.WriteCellRow(5, _model.SkipChars, _rowValues, _sectionNumber, _header)
 
         ' A break is inserted at the page limit and always after the last predictor.
         If ReportSettings.PageLayout.CurrentPage = ReportSettings.PageLayout.PageLimit Or _rowIndex2 = _model.NAX Then

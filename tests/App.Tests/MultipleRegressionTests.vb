@@ -30,6 +30,22 @@ Public Class MultipleRegressionTests
     End Sub
 
     ''' <summary>
+    ''' The coefficient and collinearity tables (sections 214 and 225) of C2 on C1 (1 to 7; C2 2 4 3
+    ''' 7 5 6 9), worked with numpy and scipy: standardized slope 0.864249 (r), the power of the
+    ''' two-sided t tests at 5% (noncentral t on 5 df) 0.862511 for the slope and 0.155351 for the
+    ''' intercept; the one predictor's 1 - R-squared is 1 and its inverse diagonal 1 / Sxx = 1 / 28.
+    ''' (A second predictor joins the model with a hidden operator, which the model parser cannot read.)
+    ''' </summary>
+    <Fact>
+    Public Sub CoefficientAndCollinearityTables()
+        Dim rows()() As String = {({"1", "2"}), ({"2", "4"}), ({"3", "3"}), ({"4", "7"}), ({"5", "5"}), ({"6", "6"}), ({"7", "9"})}
+        Dim report = ReportRun.Report(rows, Sub(p) Call New ReportBuilder5().BuildModel(157, ReportRun.Cells(214, 1, 225, 1, 204, "2", 205, "1", 207, 0.05, 100, 0.05), p))
+        For Each value In {0.864249, 0.862511, 0.155351, 1 / 28}
+            ReportRun.AssertShows(report, value, 0.000001)
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Runs the regression of column 2 on column 1 (1, 2, ...) with the given sections on and the
     ''' given cells set, tests at alpha 0.05, and returns its model.
     ''' </summary>
