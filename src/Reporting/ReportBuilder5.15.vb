@@ -61,6 +61,59 @@ Namespace Reporting
             End If
         End Sub
 
+        ''' <summary>
+        ''' Writes one row per robust-fitting iteration: the iteration number, its largest change
+        ''' and the first four coefficients of that iteration's fit (the intercept first when the
+        ''' model has one).
+        ''' </summary>
+        Private Sub BuildSecondReport()
+            Dim ruler As ReportTypes.RulerType
+            Dim intercept, k As Integer
+
+            NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(1247438))
+            ReportSettings.PageLayout.OutputWidth = 8 + _model.Rob.iter
+            _linesOnPage = 0
+            ReportPrinter.AddSectionEntry(4, 3, _sectionCount, _sectionLists)
+            _header.FirstSectionTitle = 1
+            ReportPrinter.SetRulerSixTabStops(ruler, 7L, 0.5, 2.1, 3.35, 4.6, 5.85, 7.1, 7.6, 0, 1, 1, 1, 1, 1, 1)
+            intercept = If(_model.Mdl.NoInt = 1, 0, 1)
+
+            For _rowIndex = 0 To _model.Rob.iter - 1
+                If _linesOnPage = 0 Then
+                    _header.TitleRuler = _rulers(2)
+                    ReportPrinter.WriteTitleBlock(_header)
+                    ReportPrinter.ApplyTabStops(_rulers(1), _header)
+                    ReportPrinter.ApplyFormatting(_header, 1, 1)
+                    ReportPrinter.WriteTitle2(StringTable.GetString(1247438), 0, _header)
+                    ReportPrinter.WriteBlankLine(_header)
+                    ReportPrinter.ApplyTabStops(ruler, _header)
+                    ' The first four coefficients are headed by their numbers, from 0 with an
+                    ' intercept and from 1 without.
+                    ReDim _rowValues(4)
+                    For k = 1 To Math.Min(4, _model.NX + intercept)
+                        _rowValues(k) = StringTable.GetString(1247503) & CStr(k - 1 + _model.Mdl.NoInt) & StringTable.GetString(36888)
+                    Next
+                    ReportPrinter.WriteCells("", 0, StringTable.GetString(1247236), 0, _header)
+                    ReportPrinter.WriteCells(StringTable.GetString(1168057), 0, StringTable.GetString(1247259), 0, _header)
+                    ReportPrinter.Invoke(StringTable.GetString(808574), 0, StringTable.GetString(821958), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _header)
+                    ReportPrinter.ApplyFormatting(_header, 0, 0)
+                End If
+                _linesOnPage += 1
+                ReDim _rowValues(6)
+                _rowValues(1) = _rowIndex
+                _rowValues(2) = ValueFormatter.FormatValue(_model.Rob.MaxChange(_rowIndex), _model.Fmt(7))
+                For k = 1 To Math.Min(4, _model.NAX + intercept)
+                    _rowValues(k + 2) = ValueFormatter.FormatValue(_model.Rob.Beta(_rowIndex, _model.i(k) - 1 + _model.Mdl.NoInt), _model.Fmt(1))
+                Next
+                ReportPrinter.Invoke(_rowValues(1), _sectionNumber, _rowValues(2), _sectionNumber, _rowValues(3), _sectionNumber, _rowValues(4), _sectionNumber, _rowValues(5), _sectionNumber, _rowValues(6), _sectionNumber, _header)
+                If ReportSettings.PageLayout.CurrentPage = ReportSettings.PageLayout.PageLimit Then
+                    _linesOnPage = 0
+                    ReportPrinter.InsertPageBreakIfNeeded(_header)
+                End If
+            Next
+            If _linesOnPage <> 0 Then ReportPrinter.WriteSectionBreaks(_header)
+        End Sub
+
         Private Sub ClearState()
         End Sub
 

@@ -209,6 +209,7 @@ Namespace Reporting
                             End If
                         Next
                         PopulatePanelText()
+                        If .Rob.Active <> 0 And cells(116).Values(0) <> 0 Then BuildSecondReport()
                         If .Rob.Active <> 0 And cells(119).Values(0) <> 0 Then FillRobustnessTable()
                         ' Each further response starts on a new page.
                         If y < .NumYVars Then

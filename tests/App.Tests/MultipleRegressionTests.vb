@@ -30,6 +30,19 @@ Public Class MultipleRegressionTests
     End Sub
 
     ''' <summary>
+    ''' The robust regression's page of coefficients at each iteration (section 116): iteration
+    ''' 0 is the least-squares fit of the data with the outlier, intercept 11.2625 - 4.5 * 110.65 /
+    ''' 42 = -0.592857 and slope 110.65 / 42 = 2.634524.
+    ''' </summary>
+    <Fact>
+    Public Sub RobustIterationsPageShowsEachFit()
+        Dim rows()() As String = {({"1", "2.1"}), ({"2", "3.9"}), ({"3", "6.2"}), ({"4", "7.8"}), ({"5", "10.1"}), ({"6", "30"}), ({"7", "14.1"}), ({"8", "15.9"})}
+        Dim report = ReportRun.Report(rows, Sub(p) Call New ReportBuilder5().BuildModel(158, ReportRun.Cells(116, 1, 203, 1, 44, 1.345, 45, 0.0001, 46, 30, 204, "2", 205, "1", 207, 0.05, 100, 0.05), p))
+        ReportRun.AssertShows(report, -0.592857, 0.000001)
+        ReportRun.AssertShows(report, 2.634524, 0.000001)
+    End Sub
+
+    ''' <summary>
     ''' The coefficient and collinearity tables (sections 214 and 225) of C2 on C1 (1 to 7; C2 2 4 3
     ''' 7 5 6 9), worked with numpy and scipy: standardized slope 0.864249 (r), the power of the
     ''' two-sided t tests at 5% (noncentral t on 5 df) 0.862511 for the slope and 0.155351 for the
