@@ -30,6 +30,7 @@ Partial Public NotInheritable Class ARIMA11
         ' The DataRows indexes are fixed positions of the option panel rows. Each value is
         ' converted with CInt.
         UseLogScale = CInt(DataRows(2).ParagraphValues(0))
+        MissingChoice = CInt(DataRows(30).ParagraphValues(0))
         ArOrder = CInt(Reporting.MathHelper.VariableFromTextbox(DataRows(5).ParagraphValues(0)))
         Differencing = CInt(DataRows(6).ParagraphValues(0))
         SeasonalArOrder = CInt(Reporting.MathHelper.VariableFromTextbox(DataRows(7).ParagraphValues(0)))

@@ -14,34 +14,43 @@ Partial Public NotInheritable Class ARIMA11
         MinValue = 1.7E+308
         MaxValue = -1.7E+308
 
+        ' Rows the filter leaves out are skipped, and DataLength counts the points kept.
         For SectionOneIndex = 1 To SampleSize
+            If Not FilterEngine.IsRowAllowed(SectionOneIndex) Then Continue For
 
             Call CellWriter.ReadRecord(SectionOneIndex, 1, ModelValues, RawData, _isMissing)
 
-            Series(SectionOneIndex) = CDbl(RawData(VariableNumber))
+            DataLength += 1
+            Series(DataLength) = CDbl(RawData(VariableNumber))
 
             ' Missing records take the sentinel -1.7E+308, which the later passes test for by
             ' exact equality.
-            If _isMissing = 1 Then Series(SectionOneIndex) = -1.7E+308
+            If _isMissing = 1 Then Series(DataLength) = -1.7E+308
 
             'Find largest and smallest values
-            Call MathHelper.ClampValue(Series(SectionOneIndex), MinValue, MaxValue)
+            Call MathHelper.ClampValue(Series(DataLength), MinValue, MaxValue)
 
             If UseLogScale = 1 Then
                 ' Logs need positive values, so zero and negatives are treated as missing and
                 ' filled like them.
-                If Series(SectionOneIndex) <= 0.0# Then Series(SectionOneIndex) = -1.7E+308
+                If Series(DataLength) <= 0.0# Then Series(DataLength) = -1.7E+308
             End If
 
-            If Series(SectionOneIndex) = -1.7E+308 Then HasMissingValue = 1
+            If Series(DataLength) = -1.7E+308 Then
+                HasMissingValue = 1
+                ' A dropped point (choice 2) moves the later points down.
+                If MissingChoice = 2 Then DataLength -= 1
+            End If
         Next SectionOneIndex
+        SampleSize = DataLength
 
-        'Replace missing valued with average of closet 2.
+        'Replace missing valued with average of closet 2, or carry the last one forward.
         MissingFlag = 0
         Call ProgressReporter.DoEvents2()
         If HasMissingValue = 1 Then
 
-            MissingFlag = 1
+            ' 1 to 3 for the averaged, carried forward and dropped values, which the report notes.
+            MissingFlag = 1 + MissingChoice
             For SectionOneIndex = 1 To SampleSize
 
                 If Series(SectionOneIndex) = -1.7E+308 Then
@@ -75,8 +84,9 @@ Partial Public NotInheritable Class ARIMA11
                         End If
                     Next Index
                     ' Filling runs forward, so a filled point serves as the past neighbour of the
-                    ' next gap: 10, gap, gap, 16 gives 13, then (13 + 16) / 2 = 14.5.
-                    Series(SectionOneIndex) = (NextValue + PrevValue) / 2.0#
+                    ' next gap: 10, gap, gap, 16 gives 13, then (13 + 16) / 2 = 14.5. Carried
+                    ' forward, both gaps take 10 (a leading gap the first value after it).
+                    Series(SectionOneIndex) = If(MissingChoice = 1, NextValue, (NextValue + PrevValue) / 2.0#)
                 End If
             Next SectionOneIndex
         End If

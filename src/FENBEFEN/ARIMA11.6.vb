@@ -233,9 +233,14 @@ Partial Public NotInheritable Class ARIMA11
         If Len(StopReason) > 0 Then
             Reporting.ReportPrinter.WriteCells(StopReason, 0, ReportWriterRange)
         End If
-        If MissingFlag = 1 Then
-            Reporting.ReportPrinter.WriteCells(Reporting.StringTable.GetString(909683), 0, ReportWriterRange)
-        End If
+        Select Case MissingFlag
+            Case 1
+                Reporting.ReportPrinter.WriteCells(Reporting.StringTable.GetString(909683), 0, ReportWriterRange)
+            Case 2
+                Reporting.ReportPrinter.WriteCells(Reporting.StringTable.GetString(908652), 0, ReportWriterRange)
+            Case 3
+                Reporting.ReportPrinter.WriteCells(Reporting.StringTable.GetString(908856), 0, ReportWriterRange)
+        End Select
         Reporting.ReportPrinter.WriteBlankLine(ReportWriterRange)
     End Sub
 #End Region

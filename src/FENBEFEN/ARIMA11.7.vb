@@ -49,6 +49,13 @@ Namespace FENBEFEN
             ReportPrinter.WriteBlankLine(ReportWriterRange)
 
             ReportPrinter.WriteCells(StringTable.GetString(822818), 0, ObservationCount, DefaultIndex, ReportWriterRange)
+            ' How missing values were treated: averaged, carried forward, dropped, or none found.
+            Select Case MissingFlag
+                Case 1 : ReportPrinter.WriteCells(StringTable.GetString(620079), 0, StringTable.GetString(909036), 0, ReportWriterRange)
+                Case 2 : ReportPrinter.WriteCells(StringTable.GetString(620079), 0, StringTable.GetString(909178), 0, ReportWriterRange)
+                Case 3 : ReportPrinter.WriteCells(StringTable.GetString(620079), 0, StringTable.GetString(909324), 0, ReportWriterRange)
+                Case Else : ReportPrinter.WriteCells(StringTable.GetString(620079), 0, StringTable.GetString(165885), 0, ReportWriterRange)
+            End Select
             ReportPrinter.WriteCells(StringTable.GetString(809744), 0, CurrentCombination, DefaultIndex, ReportWriterRange)
             ReportPrinter.WriteCells(StringTable.GetString(822299), 0, ValueFormatter.FormatValue(ImprovementPercent, StringTable.GetString(892374)), DefaultIndex, ReportWriterRange)
             ReportPrinter.WriteCells(StringTable.GetString(822843), 0, ResidualSumSquares, DefaultIndex, ReportWriterRange)

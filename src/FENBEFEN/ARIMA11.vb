@@ -108,6 +108,8 @@ Partial Public NotInheritable Class ARIMA11
     Private PrevValue As Double
     Private NextValue As Double
     Private MissingFlag As Integer
+    ' Cell 30: missing values are averaged from their neighbours (0), carried forward (1) or dropped (2).
+    Private MissingChoice As Integer
     Private HasMissingValue As Integer
     Private _isMissing As Integer
     Private SectionOneIndex As Integer

@@ -30,4 +30,22 @@ Public Class ArimaTests
         ReportRun.AssertShows(report, 14.039469, 0.0001)
     End Sub
 
+    ''' <summary>
+    ''' The mean model (orders 0) of ten values with the fourth missing, under each choice of cell
+    ''' 30: averaged from its neighbours ((11 + 14) / 2 = 12.5, mean 132.5 / 10 = 13.25), carried
+    ''' forward (11, mean 13.1) or dropped (mean 120 / 9 = 13.333333).
+    ''' </summary>
+    <Theory>
+    <InlineData(0, 13.25)>
+    <InlineData(1, 13.1)>
+    <InlineData(2, 13.333333)>
+    Public Sub MissingValueIsAveragedCarriedForwardOrDropped(ByVal choice As Integer, ByVal mean As Double)
+        Dim values() As String = {"10", "12", "11", "", "14", "13", "15", "14", "16", "15"}
+        Dim rows()() As String = values.Select(Function(v) New String() {v}).ToArray()
+        Dim settings = ReportRun.Cells(1, "1", 2, 0, 3, 1, 4, 0, 5, "0", 6, 0, 7, "0", 8, "0", 9, 0, 10, "0", 13, "1", 14, "100", 15, "0.000001", 16, "0.01",
+                                       17, 0, 18, "0", 19, "0.05", 30, choice, 44, 0, 46, 0, 50, 1, 74, "", 75, "", 76, "", 77, "")
+        Dim report = ReportRun.Report(rows, Sub(panel) Call New FENBEFEN.ARIMA11().Execute(34, settings, panel))
+        ReportRun.AssertShows(report, mean, 0.000001)
+    End Sub
+
 End Class
