@@ -13,8 +13,8 @@ Partial Friend NotInheritable Class CoxReportBuilder
 		_lineCount = 0
 		_document.FirstSectionTitle = 1
 		
-		' Row 0 is the full model, rows 1 to NumTerms are the single terms, and row NumTerms + 1
-		' is the null model, so Terms is read only from index 1.
+		' Row 0 is the null model, rows 1 to NumTerms are the single terms, and row NumTerms + 1
+		' is the full model, so Terms is read only from index 1.
 		For _termIndex = 0 To _analysis.FullModel.NumTerms + 1
 			
 			If _lineCount = 0 Then
@@ -38,16 +38,15 @@ Partial Friend NotInheritable Class CoxReportBuilder
 				_cellValues(1) = StringTable.GetString(951013)
 				_cellValues(2) = _model.NumActiveXs
 				
-                _cellValues(3) = ValueFormatter.FormatValue(_analysis.FullLogLike, _labels(6))
+                _cellValues(3) = ValueFormatter.FormatValue(_analysis.NullLogLike, _labels(6))
 				_cellValues(4) = ValueFormatter.FormatValue(0.0, _labels(13))
 				_cellValues(5) = ValueFormatter.FormatValue(_analysis.RSquared, _labels(13))
 			ElseIf _termIndex = _analysis.FullModel.NumTerms + 1 Then 
 				_cellValues(1) = StringTable.GetString(951032)
 				_degreesFreedom = _model.NumActiveXs
                 _cellValues(2) = _degreesFreedom
-                _cellValues(3) = ValueFormatter.FormatValue(_analysis.NullLogLike, _labels(6))
-                ' This row mirrors the full-model row: all of RSquared appears as lost and nothing
-                ' as kept.
+                _cellValues(3) = ValueFormatter.FormatValue(_analysis.FullLogLike, _labels(6))
+                ' This row mirrors the null-model row: all of RSquared is kept and nothing lost.
                 _cellValues(4) = ValueFormatter.FormatValue(_analysis.RSquared, _labels(13))
                 _cellValues(5) = ValueFormatter.FormatValue(0.0, _labels(13))
 			Else
@@ -56,18 +55,17 @@ Partial Friend NotInheritable Class CoxReportBuilder
                 _cellValues(2) = _degreesFreedom
                 _cellValues(3) = ValueFormatter.FormatValue(_analysis.FullModel.Terms(_termIndex).LogLike, _labels(6))
 
-                ' The value stays 0 unless the term's log-likelihood is above the full model's,
-                ' with n = NumEvents + NumCensored; e.g. n = 100, full -200, term -195 gives 1 -
-                ' exp(0.02 * -5) = 1 - 0.9048 = 0.0952.
-                If (_analysis.FullLogLike < _analysis.FullModel.Terms(_termIndex).LogLike) Then
-                    _adjustedValue = 1 - Math.Exp(2 / (_analysis.NumEvents + _analysis.NumCensored) * (_analysis.FullLogLike - _analysis.FullModel.Terms(_termIndex).LogLike))
+                ' The R-squared of the model without the term, against the null model: 0 unless the
+                ' term's log-likelihood is above the null model's, with n = NumEvents +
+                ' NumCensored; e.g. n = 100, null -200, term -195 gives 1 - exp(0.02 * -5) = 0.0952.
+                If (_analysis.NullLogLike < _analysis.FullModel.Terms(_termIndex).LogLike) Then
+                    _adjustedValue = 1 - Math.Exp(2 / (_analysis.NumEvents + _analysis.NumCensored) * (_analysis.NullLogLike - _analysis.FullModel.Terms(_termIndex).LogLike))
                 Else
                     _adjustedValue = 0
                 End If
 
 				_cellValues(4) = ValueFormatter.FormatValue(_adjustedValue, _labels(13))
-				' Column 5 is RSquared minus the lost share, so a term whose value stayed 0 shows
-				' the full RSquared here.
+				' Column 5 is RSquared minus the share kept without the term: the share the term adds.
 				_cellValues(5) = ValueFormatter.FormatValue((_analysis.RSquared - _adjustedValue), _labels(13))
 			End If
 
