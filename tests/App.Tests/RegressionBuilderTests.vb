@@ -16,10 +16,15 @@ Public Class RegressionBuilderTests
     <Fact>
     Public Sub NonInferiorityTTestComparesTwoColumns()
         Dim rows()() As String = {({"5.1", "4.2"}), ({"6.3", "5.0"}), ({"5.8", "4.9"}), ({"7.0", "5.6"}), ({"6.1", "4.4"}), ({"5.5", ""})}
-        ' Two-column input (122) of columns 1 and 2 (123, 124), confidence 95% (142), margin 1
-        ' (69) above zero (2), tests at alpha 0.05 (70).
-        Dim settings = ReportRun.Cells(122, 1, 123, "1", 124, "2", 142, 95, 2, 0, 69, 1, 70, 0.05)
-        Dim report = ReportRun.Report(rows, Sub(panel) Call New AnalysisParameters().LoadPanel(414, settings, panel))
+        ' Two-column input of columns 1 and 2, margin 1 (above zero, as the panel starts); the
+        ' panel's 95% confidence and alpha 0.05.
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_414_TTest2NI, 414,
+            Sub(p)
+                p.Checkbox1(122).CheckState = CheckState.Checked
+                p.Textbox1(123).Text = "1"
+                p.Textbox1(124).Text = "2"
+                p.Textbox1(69).Text = "1"
+            End Sub)
         ReportRun.AssertShows(report, 0.393996, 0.000001)
         ReportRun.AssertShows(report, 0.30457, 0.000001)
         ReportRun.AssertShows(report, 1.988763, 0.000001)
@@ -53,12 +58,16 @@ Public Class RegressionBuilderTests
     <Fact>
     Public Sub ComparableSalesAdjustTheNearestSales()
         Dim rows()() As String = {({"", "1500"}), ({"100000", "1450"}), ({"120000", "1600"}), ({"95000", "1300"}), ({"130000", "1750"})}
-        ' Subject by row range (130, 131), price column 1 (23), column 2 both the similarity
-        ' variable of weight 1 (25, 26) and the adjustment of 50 a unit (201, 202); three sales
-        ' kept (83, 84, 86), valued by their mean (97), distances to 4 decimals (91), the summary
-        ' and the adjustment grid (89, 88).
-        Dim settings = ReportRun.Cells(130, 2, 131, "1 TO 1", 23, "1", 25, "2", 26, "1", 201, "2", 202, "50", 83, 3, 84, 3, 86, 3, 97, 2, 91, 4, 89, 1, 88, 1)
-        Dim report = ReportRun.Report(rows, Sub(panel) Call New ReportBuilder21().PopulateReport(371, settings, panel))
+        ' Price column 1, column 2 both the similarity variable (the panel's weight 1) and the
+        ' adjustment of 50 a unit; as the panel starts, the subject in row 1, three sales valued by
+        ' their mean, distances to 4 decimals, the summary and the adjustment grid.
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_371_CompSales1b, 371,
+            Sub(p)
+                p.Textbox1(23).Text = "1"
+                p.Textbox1(25).Text = "2"
+                p.Textbox1(201).Text = "2"
+                p.Textbox1(202).Text = "50"
+            End Sub)
         ReportRun.AssertShows(report, 0.2582, 0.00005)
         ReportRun.AssertShows(report, 1.0328, 0.00005)
         ReportRun.AssertShows(report, 102500, 0.5)
