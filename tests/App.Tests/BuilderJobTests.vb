@@ -15,10 +15,9 @@ Public Class BuilderJobTests
     <Fact>
     Public Sub DataScreeningCountsAndNormality()
         Dim rows()() As String = {({"3", "10"}), ({"5", "12"}), ({"4", ""}), ({"8", "15"}), ({"6", "11"}), ({"7", "13"}), ({"2", "9"}), ({"9", "20"}), ({"5", "14"}), ({"6", "12"})}
-        ' Variables C1 C2, 20 distinct values tracked, no Box-Cox, alpha 0.05, the summary and
-        ' normality sections on.
-        Dim settings = ReportRun.Cells(1, "1 2", 2, 20, 3, 0, 9, 0.05, 10, 1, 12, 1, 13, 1, 20, "", 21, "")
-        Dim report = ReportRun.Report(rows, Sub(panel) Call New SampleStatistics().LoadReport(23, settings, panel))
+        ' Variables C1 C2; the panel's defaults: 20 distinct values tracked, no estimates of the
+        ' missing values, alpha 0.05, the summary and normality sections on.
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_023_DataScreening_1, 23, Sub(p) p.Textbox1(1).Text = "1 2")
         ReportRun.AssertShows(report, 12.888889, 0.000001)
         ReportRun.AssertShows(report, 3.25747, 0.000001)
         ReportRun.AssertShows(report, 1.807261, 0.000001)
