@@ -218,10 +218,12 @@ Partial Friend NotInheritable Class ReportBuilder9
                 ReportSettings.PageLayout.PageBreakFlag = 0
             End If
             ProgressReporter.DoEvents2()
-            ' With several responses, Indices01 keeps its existing contents.
+            ' With several responses, the title lists them all.
             If Number110 = 1 Then
                 ReDim Indices01(1)
                 Indices01(1) = Factors01(1).Var.VarNo
+            Else
+                Indices01 = Indices03
             End If
             CurrentHeight.Ptt.Line1b = CellWriter.BuildVariableList(Number110, Indices01, Number112, 0, 0)
             WriteStandardSectionsPage()

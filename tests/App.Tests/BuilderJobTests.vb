@@ -36,10 +36,18 @@ Public Class BuilderJobTests
     <Fact>
     Public Sub OneWayAnovaOfThreeGroups()
         Dim rows()() As String = {({"5", "1"}), ({"7", "1"}), ({"6", "1"}), ({"8", "2"}), ({"9", "2"}), ({"10", "2"}), ({"4", "3"}), ({"3", "3"}), ({"5", "3"}), ({"6", "3"})}
-        ' Response C1, factor C2, alpha 0.05, the test, table, variance and Kruskal-Wallis
-        ' sections on, plots off, six decimals.
-        Dim settings = ReportRun.Cells(1, "1", 2, "2", 8, 0.05, 12, 1, 13, 1, 14, 1, 127, 1, 15, 1, 16, 1, 122, 6, 123, 6, 124, 6, 125, 6, 126, 6, 128, 6, 129, 6)
-        Dim report = ReportRun.Report(rows, Sub(panel) Call New ReportBuilder20().RunAnalysis(5, settings, panel))
+        ' Response C1, factor C2, six decimals, plots off; alpha 0.05 and the report sections as
+        ' the panel has them.
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_005_ANOVA1W_1, 5,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(2).Text = "2"
+                For Each decimals In {122, 123, 124, 125, 126, 128, 129}
+                    p.Combobox1(decimals).Text = "6"
+                Next
+                p.Checkbox1(17).CheckState = CheckState.Unchecked
+                p.Checkbox1(18).CheckState = CheckState.Unchecked
+            End Sub)
         ReportRun.AssertShows(report, 1.285714, 0.000001)
         ReportRun.AssertShows(report, 13.65, 0.000001)
         ReportRun.AssertShows(report, 0.00384, 0.000001)
@@ -77,9 +85,14 @@ Public Class BuilderJobTests
     <Fact>
     Public Sub GageStudyVarianceComponents()
         Dim rows()() As String = {({"10.1", "1", "1"}), ({"10.3", "1", "1"}), ({"10.6", "1", "2"}), ({"10.4", "1", "2"}), ({"12.0", "2", "1"}), ({"12.4", "2", "1"}), ({"12.5", "2", "2"}), ({"12.9", "2", "2"}), ({"8.9", "3", "1"}), ({"9.3", "3", "1"}), ({"9.6", "3", "2"}), ({"9.4", "3", "2"})}
-        ' Response C1, parts C2, operators C3, 95 percent limits, the tables on and plots off.
-        Dim settings = ReportRun.Cells(1, "1", 2, "2", 6, "3", 7, 95, 15, 1, 16, 1, 17, 1, 18, 1, 19, 1, 20, 1, 21, 1)
-        Dim report = ReportRun.Report(rows, Sub(panel) Call New ReportBuilder9().BuildPageReport(85, settings, panel))
+        ' Response C1, parts C2, operators C3; 95 percent limits, the tables on and plots off as
+        ' the panel has them.
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_085_RRStudy, 85,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(2).Text = "2"
+                p.Textbox1(6).Text = "3"
+            End Sub)
         ReportRun.AssertShows(report, 20.58, 0.000001)
         ReportRun.AssertShows(report, 2.57, 0.000001)
         ReportRun.AssertShows(report, 0.078333, 0.000001)
@@ -98,10 +111,16 @@ Public Class BuilderJobTests
     <Fact>
     Public Sub RatioOfPolynomialsFit()
         Dim rows()() As String = {({"2.02", "1"}), ({"2.47", "2"}), ({"2.81", "3"}), ({"3.02", "4"}), ({"3.123", "5"}), ({"3.28", "6"}), ({"3.323", "7"}), ({"3.38", "8"})}
-        ' Y C1 and X C2 untransformed (transform 6), x to the first power above and below, the
-        ' damping settings, 500 iterations at most, alpha 0.05, plots off.
-        Dim settings = ReportRun.Cells(1, "1", 3, "2", 2, 5, 4, 5, 8, 1, 13, 1, 46, 0.01, 47, 10, 48, 0.1, 49, 0.000001, 50, 500, 54, 0.05)
-        Dim report = ReportRun.Report(rows, Sub(panel) Call New CurveFitter2().BuildFitPlots(17, settings, panel))
+        ' Y C1 and X C2, plots off; as the panel has them: untransformed, x to the first power
+        ' above and below, the damping settings, 500 iterations at most, alpha 0.05.
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_017_CurveFitRPF, 17,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(3).Text = "2"
+                For Each plot In {59, 60, 87, 88, 89, 90}
+                    p.Checkbox1(plot).CheckState = CheckState.Unchecked
+                Next
+            End Sub)
         ReportRun.AssertShows(report, 1.038974, 0.0002)
         ReportRun.AssertShows(report, 1.951374, 0.0002)
         ReportRun.AssertShows(report, 0.487538, 0.0002)
@@ -116,10 +135,18 @@ Public Class BuilderJobTests
     <Fact>
     Public Sub SumOfFunctionsFit()
         Dim rows()() As String = {({"3.02", "1"}), ({"7.049", "2"}), ({"10.306", "3"}), ({"13.179", "4"}), ({"15.808", "5"}), ({"18.405", "6"}), ({"20.828", "7"}), ({"23.218", "8"})}
-        ' Y C1 untransformed, X C2; term 1 x (function 6), term 2 ln x (function 4), each of
-        ' 1 * x + 0; the damping settings, 500 iterations at most, alpha 0.05, plots off.
-        Dim settings = ReportRun.Cells(1, "1", 3, "2", 2, 5, 7, 6, 8, 0, 9, 1, 10, 4, 11, 0, 12, 1, 46, 0.01, 47, 0.1, 48, 10, 49, 0.000001, 50, 500, 54, 0.05)
-        Dim report = ReportRun.Report(rows, Sub(panel) Call New ModelFitter2().BuildFitPlots(20, settings, panel))
+        ' Y C1, X C2; term 2 ln x (function 4), plots off; as the panel has them: Y untransformed,
+        ' term 1 x (function 6), each term of 1 * x + 0, the damping settings, 500 iterations at
+        ' most, alpha 0.05.
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_020_CurveFitSF, 20,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(3).Text = "2"
+                p.Combobox1(10).Text = "4"
+                For Each plot In {59, 60, 87, 88, 89, 90}
+                    p.Checkbox1(plot).CheckState = CheckState.Unchecked
+                Next
+            End Sub)
         For Each value As Double In {1.008349, 1.997626, 3.001684, 0.021019, 0.014302, 0.049807}
             ReportRun.AssertShows(report, value, 0.000001)
         Next
