@@ -67,9 +67,19 @@ Public Class BuilderJobTests
     <Fact>
     Public Sub TwoLevelDesignEffects()
         Dim rows()() As String = {({"31", "-1", "-1"}), ({"47", "1", "-1"}), ({"39", "-1", "1"}), ({"75", "1", "1"})}
-        ' Response C1, factors C2 C3, no blocks, interactions up to two factors, alpha 0.05.
-        Dim settings = ReportRun.Cells(1, "1", 3, "2 3", 2, "", 7, 3, 8, 0.05, 12, 0, 13, 0)
-        Dim report = ReportRun.Report(rows, Sub(panel) Call New ExperimentReport().BuildReport(27, settings, panel))
+        ' Response C1, factors C2 C3, no decimals, the effect plot off; as the panel has them: no
+        ' blocks, every interaction, alpha 0.05. Its menu item is on the panel window's menu.
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n)
+                                                                   n.P_056_CorrMat_1.PerformClick()
+                                                                   Return ReportSettings.PanelForms(56).P_027_DOE2LD_1
+                                                               End Function, 27,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(3).Text = "2 3"
+                p.Combobox1(12).Text = "0"
+                p.Combobox1(13).Text = "0"
+                p.Checkbox1(11).CheckState = CheckState.Unchecked
+            End Sub)
         For Each value As Double In {48, 26, 18, 10, 676, 324, 100, 1100}
             ReportRun.AssertShows(report, value, 0)
         Next
