@@ -396,11 +396,13 @@ Partial Friend Class RegressionReport4
 ' Each Oh entry picks a descriptor by index, and its sign gives the value to restore. For example,
 ' -42 clears RangeDescriptors(42) to 0, while 42 sets it to 1.
 CleanUp: 
+		' An option not yet noted (a run stopped before ApplySelectionPreset noted them) is 0 and
+		' has nothing to restore.
 		For VariableIndex = 1 To _regression.NOh
 			InnerIndex = _regression.Oh(VariableIndex)
 			If InnerIndex < 0 Then
 				RangeDescriptors(Math.Abs(InnerIndex)).Values(0) = 0
-			Else
+			ElseIf InnerIndex > 0 Then
 				RangeDescriptors(InnerIndex).Values(0) = 1
 			End If
 		Next VariableIndex

@@ -503,11 +503,13 @@ Partial Friend NotInheritable Class ReportBuilder6
 
 L0:
         'Restore Options Choices Before Exit
+        ' An option not yet noted (a run stopped before LoadRowFlags noted them) is 0 and has
+        ' nothing to restore.
         For _termIndex = 1 To _regressionModel.NOh
             _labelOffset = _regressionModel.Oh(_termIndex)
             If _labelOffset < 0 Then
                 _dataBlocks(Math.Abs(_labelOffset)).Values(0) = 0
-            Else
+            ElseIf _labelOffset > 0 Then
                 _dataBlocks(_labelOffset).Values(0) = 1
             End If
         Next _termIndex
