@@ -14,8 +14,15 @@ Public Class MoreBuilderJobTests
     ''' </summary>
     <Fact>
     Public Sub DiagnosticTestTableAndOddsRatio()
-        Dim settings = ReportRun.Cells(1, "40", 3, "10", 2, "8", 4, "42", 5, 95, 7, 4, 34, 1, 35, 1, 39, 1)
-        Dim report = ReportRun.Report({({"x"})}, Sub(panel) Call New LayoutBuilder4().Render(172, settings, panel))
+        ' The four counts typed; 95 percent limits, four decimals and the count, proportion and
+        ' statistics sections as the panel has them.
+        Dim report = MultivariateTests.RunFromNavigator({({"x"})}, Function(n) n.P_172_BinDiagSingle1a, 172,
+            Sub(p)
+                p.Textbox1(1).Text = "40"
+                p.Textbox1(3).Text = "10"
+                p.Textbox1(2).Text = "8"
+                p.Textbox1(4).Text = "42"
+            End Sub)
         ReportRun.AssertShows(report, 48, 0)
         ReportRun.AssertShows(report, 52, 0)
         ReportRun.AssertShows(report, 0.4, 0.00005)
@@ -33,8 +40,15 @@ Public Class MoreBuilderJobTests
     ''' </summary>
     <Fact>
     Public Sub PairedDiagnosticTestsCompareShares()
-        Dim settings = ReportRun.Cells(1, "30", 3, "10", 2, "5", 4, "55", 8, 0.05, 9, 0.05, 10, 4, 11, 4, 12, 0.1, 13, 1.25)
-        Dim report = ReportRun.Report({({"x"})}, Sub(panel) Call New ReportPageBuilder().BuildReport(174, settings, panel))
+        ' The four pair counts typed; alpha 0.05, margins 0.1 and 1.25 and four decimals as the
+        ' panel has them.
+        Dim report = MultivariateTests.RunFromNavigator({({"x"})}, Function(n) n.P_174_BinDiagPair1a, 174,
+            Sub(p)
+                p.Textbox1(1).Text = "30"
+                p.Textbox1(3).Text = "10"
+                p.Textbox1(2).Text = "5"
+                p.Textbox1(4).Text = "55"
+            End Sub)
         For Each expected In {0.35, -0.0253, 0.1253, 1.1429, 0.933, 1.3999, 1.291, 0.1967}
             ReportRun.AssertShows(report, expected, 0.00005)
         Next
@@ -50,8 +64,7 @@ Public Class MoreBuilderJobTests
     <Fact>
     Public Sub MetaAnalysisOfProportionsPoolsStudies()
         Dim rows()() As String = {({"12", "38", "20", "30"}), ({"5", "45", "9", "41"}), ({"15", "85", "25", "75"})}
-        Dim settings = ReportRun.Cells(1, "1", 2, "2", 3, "3", 4, "4", 12, 0.05, 18, 1, 19, 1, 20, 1, 16, 1, 13, 1, 17, 1, 22, 1)
-        Dim report = ReportRun.Report(rows, Sub(panel) Call New PlotReportWriter().BuildReport(178, settings, panel))
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_178_MetaProp_2, 178, AddressOf TypeStudyColumns)
         For Each expected In {0.506073, 0.307943, 0.831679, 33.288143, 0.59347, -0.104477, 0.038095, 0.981133, 0.24}
             ReportRun.AssertShows(report, expected, 0.000001)
         Next
@@ -67,10 +80,16 @@ Public Class MoreBuilderJobTests
     <Fact>
     Public Sub MetaAnalysisOfPairedProportionsPoolsStudies()
         Dim rows()() As String = {({"12", "8", "3", "27"}), ({"20", "10", "5", "15"}), ({"9", "6", "2", "33"})}
-        Dim settings = ReportRun.Cells(1, "1", 2, "2", 3, "3", 4, "4", 12, 0.05, 18, 1, 19, 1, 20, 1, 16, 1, 13, 1, 17, 1, 22, 1)
-        Dim report = ReportRun.Report(rows, Sub(panel) Call New PlotReportBuilder().PopulateForm(179, settings, panel))
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_179_MetaCProp_2, 179, AddressOf TypeStudyColumns)
         For Each expected In {2.385284, 1.138057, 4.999384, 1.269477, 0.091155, 5.301451, 0.021308, 0.3}
             ReportRun.AssertShows(report, expected, 0.000001)
+        Next
+    End Sub
+
+    ''' <summary>The study columns C1 to C4; alpha 0.05, the three measures and the summary, study and limits tables as the panel has them.</summary>
+    Private Shared Sub TypeStudyColumns(ByVal p As FENBEFEN.PanelFrm)
+        For k As Integer = 1 To 4
+            p.Textbox1(k).Text = CStr(k)
         Next
     End Sub
 
@@ -92,8 +111,23 @@ Public Class MoreBuilderJobTests
         Dim settings = ReportRun.Cells(1, "3", 2, 0, 3, "1", 4, 2, 5, "0 1 2", 6, 0, 7, "2", 8, 0, 9, "0 1 10",
             346, 0.1, 347, 0.5, 348, 0.00000001, 349, 0.001, 350, 100000, 369, 1, 403, 1, 404, 1, 405, 0.5, 406, 0.000001, 407, 0.0000001,
             409, 1, 410, 0.0001, 412, 5, 381, 1, 352, 6, 354, 6, 353, 1, 355, 1, 356, 1, 357, 1, 358, 1, 359, 1, 361, 1, 437, 6)
-        For Each run As Action(Of FENBEFEN.PanelFrm) In {Sub(panel) Call New ScatterReportBuilder().BuildReport(171, settings, panel), Sub(panel) Call New ReportBuilder25().RunEstimation(372, settings, panel)}
-            Dim report = ReportRun.Report(rows, run)
+        ' 171 from its panel: the value and the two terms typed, six decimals, plots off; the
+        ' search settings and report sections as the panel has them.
+        Dim report171 = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_171_Hybrid_1, 171,
+            Sub(p)
+                p.Textbox1(1).Text = "3"
+                p.Textbox1(3).Text = "1"
+                p.Combobox1(4).Text = "2"
+                p.Textbox1(5).Text = "0 1 2"
+                p.Textbox1(7).Text = "2"
+                p.Textbox1(9).Text = "0 1 10"
+                p.Combobox1(352).Text = "6"
+                p.Combobox1(354).Text = "6"
+                For Each plot In {362, 363, 364}
+                    p.Checkbox1(plot).CheckState = CheckState.Unchecked
+                Next
+            End Sub)
+        For Each report As String In {report171, ReportRun.Report(rows, Sub(panel) Call New ReportBuilder25().RunEstimation(372, settings, panel))}
             ReportRun.AssertShows(report, 0.5, 0.000001)
             ReportRun.AssertShows(report, 8.485281, 0.000001)
             ReportRun.AssertShows(report, 6.11475, 0.000001)
