@@ -35,10 +35,17 @@ Public Class RegressionBuilderTests
     <Fact>
     Public Sub CrossTabulationShowsExpectedCountsAndChiSquare()
         Dim rows()() As String = {({"A", "X"}), ({"A", "Y"}), ({"B", "X"}), ({"B", "X"}), ({"A", "X"}), ({"B", "Y"}), ({"B", "Y"}), ({"A", "Y"}), ({"A", "X"})}
-        ' Sheet input (110), row variable column 1 (1), column variable column 2 (6), both
-        ' categorical (90, 92), the break tables (61) with their eight statistics (66-73).
-        Dim settings = ReportRun.Cells(110, 0, 1, "1", 6, "2", 90, 0, 92, 0, 61, 1, 66, 1, 67, 1, 68, 1, 69, 1, 70, 1, 71, 1, 72, 1, 73, 1)
-        Dim report = ReportRun.Report(rows, Sub(panel) Call New BreakTableBuilder().BuildTabulation(164, settings, panel))
+        ' Row variable column 1, column variable column 2, the tables' expected counts, chi-square
+        ' parts and residuals; as the panel has them: both categorical, the tables with their
+        ' counts and percents.
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_164_CrossTab_1, 164,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(6).Text = "2"
+                For Each statistic In {70, 71, 72, 73}
+                    p.Checkbox1(statistic).CheckState = CheckState.Checked
+                Next
+            End Sub)
         ReportRun.AssertShows(report, 2.777778, 0.000001)
         ReportRun.AssertShows(report, -0.149071, 0.000001)
         ReportRun.AssertShows(report, 0.09, 0.000001)
