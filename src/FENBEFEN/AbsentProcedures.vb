@@ -4,62 +4,6 @@
 ' throws NotImplementedException naming its procedure until the class is written.
 Namespace FENBEFEN
 
-    ''' <summary>Procedure 166.</summary>
-    Friend NotInheritable Class FreqTables9
-        Friend Sub BuildTables(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (FreqTables9) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 303.</summary>
-    Friend NotInheritable Class PointBiserialCorr
-        Friend Sub Calculate(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (PointBiserialCorr) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 311.</summary>
-    Friend NotInheritable Class OutlierTests
-        Friend Sub AnalyzeOutliers(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (OutlierTests) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 312.</summary>
-    Friend NotInheritable Class TTestPairedEq
-        Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (TTestPairedEq) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 313.</summary>
-    Friend NotInheritable Class TTestPairedNI
-        Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (TTestPairedNI) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 319.</summary>
-    Friend NotInheritable Class StemLeafClass
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (StemLeafClass) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 320.</summary>
-    Friend NotInheritable Class StemLeafBBClass
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (StemLeafBBClass) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 331.</summary>
-    Friend NotInheritable Class NormalityTestsType
-        Friend Sub RunNormalityTests(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (NormalityTestsType) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 366.</summary>
     Friend NotInheritable Class MinSpanTreeCode
         Friend Sub BuildMinSpanTree(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
@@ -92,41 +36,6 @@ Namespace FENBEFEN
     Friend NotInheritable Class TransshipmentCode
         Friend Sub GenerateReport(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (TransshipmentCode) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 397.</summary>
-    Friend NotInheritable Class DescTablesToDatabase
-        Friend Sub BuildTables(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (DescTablesToDatabase) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 410.</summary>
-    Friend NotInheritable Class TTestPairedSup
-        Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (TTestPairedSup) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 411.</summary>
-    Friend NotInheritable Class TTest1NI
-        Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (TTest1NI) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 412.</summary>
-    Friend NotInheritable Class TTest1Sup
-        Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (TTest1Sup) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 413.</summary>
-    Friend NotInheritable Class TTest1Eq
-        Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (TTest1Eq) is not in this build")
         End Sub
     End Class
 

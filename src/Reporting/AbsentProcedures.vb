@@ -81,13 +81,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 24.</summary>
-    Friend NotInheritable Class RunsTestReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (RunsTestReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 29.</summary>
     Friend NotInheritable Class CodeTableReport
         Friend Sub BuildTable(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -222,48 +215,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 63.</summary>
-    Friend NotInheritable Class ChartBuilder5
-        Friend Sub RenderReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ChartBuilder5) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 70.</summary>
-    Friend NotInheritable Class ReportBuilder16
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder16) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedures 74, 76, 79, 82, 88, 110, 111, 112, 113, 114, 115, 116, 117, 176, 391, 392.</summary>
-    Friend NotInheritable Class AnovaReport
-        Friend Sub RunAnalysis(ByVal formType As FENBEFEN.Enums._FormType, ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (AnovaReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 75.</summary>
-    Friend NotInheritable Class ContourPlotter
-        Friend Sub PlotContour(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ContourPlotter) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 78.</summary>
-    Friend NotInheritable Class TrendTestReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (TrendTestReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 81.</summary>
-    Friend NotInheritable Class RankReportWriter
-        Friend Sub WriteReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (RankReportWriter) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 83.</summary>
     Friend NotInheritable Class ScatterPlotReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -275,20 +226,6 @@ Namespace Reporting
     Friend NotInheritable Class ReportBuilder3
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder3) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedures 87, 109, 118, 119.</summary>
-    Friend NotInheritable Class BoxPlotExporter
-        Friend Sub BuildBoxPlot(ByVal formType As FENBEFEN.Enums._FormType, ByVal formOption As ReportWriter4.FormOption, ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (BoxPlotExporter) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 89.</summary>
-    Friend NotInheritable Class EquivalenceReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (EquivalenceReport) is not in this build")
         End Sub
     End Class
 
@@ -376,20 +313,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 120.</summary>
-    Friend NotInheritable Class MosaicPlotData
-        Friend Sub Generate(ByVal formType As FENBEFEN.Enums._FormType, ByVal formOption As ReportWriter4.FormOption, ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (MosaicPlotData) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 121.</summary>
-    Friend NotInheritable Class RegressionReport
-        Friend Sub Analyze(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (RegressionReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 136.</summary>
     Friend NotInheritable Class SalesComparisonCalculator
         Friend Sub GenerateReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -429,27 +352,6 @@ Namespace Reporting
     Friend NotInheritable Class T2Reporter
         Friend Sub Build(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (T2Reporter) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 165.</summary>
-    Friend NotInheritable Class OptimizationReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (OptimizationReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 173.</summary>
-    Friend NotInheritable Class FrontierReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (FrontierReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 175.</summary>
-    Friend NotInheritable Class OriginRegressionReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (OriginRegressionReport) is not in this build")
         End Sub
     End Class
 
@@ -579,31 +481,10 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 305.</summary>
-    Friend NotInheritable Class ItemAnalysisReport
-        Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ItemAnalysisReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedures 309, 310, 314, 315.</summary>
     Friend NotInheritable Class BoxPlotLabelledExporter
         Friend Sub BuildChart(ByVal formType As FENBEFEN.Enums._FormType, ByVal formOption As ReportWriter4.FormOption, ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (BoxPlotLabelledExporter) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 317.</summary>
-    Friend NotInheritable Class RateReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (RateReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 333.</summary>
-    Friend NotInheritable Class ProportionColumnReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ProportionColumnReport) is not in this build")
         End Sub
     End Class
 
@@ -625,20 +506,6 @@ Namespace Reporting
     Friend NotInheritable Class InflatedPoissonReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (InflatedPoissonReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedures 387, 388.</summary>
-    Friend NotInheritable Class CoincidenceReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (CoincidenceReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 16: the class is here, its entry is not.</summary>
-    Partial Class TestReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (TestReport) is not in this build")
         End Sub
     End Class
 
