@@ -50,7 +50,7 @@ Namespace Reporting
                         lines(21) = .BuildCheckBox("Means", 1, 0, 0, "", 0, 0)
                         lines(63) = .BuildHeadingPanel("Format", 0, 0, 0)
                         lines(8) = .BuildCheckBox("Full precision", 1, 0, 0, "", 0, 0)
-                        lines(13) = .BuildNumberedButton(_ButtonType.List_1, "Labels", 0, 0, 0, 0, 0, 0, "", 0, 0, 0)
+                        lines(13) = .BuildSizedButton(_ButtonType.TextBox_3, "Labels (0 names, 1 labels, 2 both)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                         .Push(150, 110)
                         lines(64) = .BuildHeadingPanel("Plots", 0, 0, 0)
                         lines(30) = .BuildCheckBox("Term plots", 0, 0, 0, "", 0, 0)

@@ -36,7 +36,7 @@ Public Class BuilderJobTests
     <Fact>
     Public Sub OneWayAnovaOfThreeGroups()
         Dim rows()() As String = {({"5", "1"}), ({"7", "1"}), ({"6", "1"}), ({"8", "2"}), ({"9", "2"}), ({"10", "2"}), ({"4", "3"}), ({"3", "3"}), ({"5", "3"}), ({"6", "3"})}
-        ' Response C1, factor C2, six decimals, plots off; alpha 0.05 and the report sections as
+        ' Response C1, factor C2, six decimals; alpha 0.05, the report sections on and plots off as
         ' the panel has them.
         Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_005_ANOVA1W_1, 5,
             Sub(p)
@@ -45,8 +45,6 @@ Public Class BuilderJobTests
                 For Each decimals In {122, 123, 124, 125, 126, 128, 129}
                     p.Combobox1(decimals).Text = "6"
                 Next
-                p.Checkbox1(17).CheckState = CheckState.Unchecked
-                p.Checkbox1(18).CheckState = CheckState.Unchecked
             End Sub)
         ReportRun.AssertShows(report, 1.285714, 0.000001)
         ReportRun.AssertShows(report, 13.65, 0.000001)
@@ -67,8 +65,8 @@ Public Class BuilderJobTests
     <Fact>
     Public Sub TwoLevelDesignEffects()
         Dim rows()() As String = {({"31", "-1", "-1"}), ({"47", "1", "-1"}), ({"39", "-1", "1"}), ({"75", "1", "1"})}
-        ' Response C1, factors C2 C3, no decimals, the effect plot off; as the panel has them: no
-        ' blocks, every interaction, alpha 0.05. Its menu item is on the panel window's menu.
+        ' Response C1, factors C2 C3, no decimals; as the panel has them: no blocks, every
+        ' interaction, alpha 0.05, the effect plot off. Its menu item is on the panel window's menu.
         Dim report = MultivariateTests.RunFromNavigator(rows, Function(n)
                                                                    n.P_056_CorrMat_1.PerformClick()
                                                                    Return ReportSettings.PanelForms(56).P_027_DOE2LD_1
@@ -78,7 +76,6 @@ Public Class BuilderJobTests
                 p.Textbox1(3).Text = "2 3"
                 p.Combobox1(12).Text = "0"
                 p.Combobox1(13).Text = "0"
-                p.Checkbox1(11).CheckState = CheckState.Unchecked
             End Sub)
         For Each value As Double In {48, 26, 18, 10, 676, 324, 100, 1100}
             ReportRun.AssertShows(report, value, 0)
@@ -121,15 +118,12 @@ Public Class BuilderJobTests
     <Fact>
     Public Sub RatioOfPolynomialsFit()
         Dim rows()() As String = {({"2.02", "1"}), ({"2.47", "2"}), ({"2.81", "3"}), ({"3.02", "4"}), ({"3.123", "5"}), ({"3.28", "6"}), ({"3.323", "7"}), ({"3.38", "8"})}
-        ' Y C1 and X C2, plots off; as the panel has them: untransformed, x to the first power
-        ' above and below, the damping settings, 500 iterations at most, alpha 0.05.
+        ' Y C1 and X C2; as the panel has them: untransformed, x to the first power above and below,
+        ' the damping settings, 500 iterations at most, alpha 0.05, plots off.
         Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_017_CurveFitRPF, 17,
             Sub(p)
                 p.Textbox1(1).Text = "1"
                 p.Textbox1(3).Text = "2"
-                For Each plot In {59, 60, 87, 88, 89, 90}
-                    p.Checkbox1(plot).CheckState = CheckState.Unchecked
-                Next
             End Sub)
         ReportRun.AssertShows(report, 1.038974, 0.0002)
         ReportRun.AssertShows(report, 1.951374, 0.0002)
@@ -145,17 +139,14 @@ Public Class BuilderJobTests
     <Fact>
     Public Sub SumOfFunctionsFit()
         Dim rows()() As String = {({"3.02", "1"}), ({"7.049", "2"}), ({"10.306", "3"}), ({"13.179", "4"}), ({"15.808", "5"}), ({"18.405", "6"}), ({"20.828", "7"}), ({"23.218", "8"})}
-        ' Y C1, X C2; term 2 ln x (function 4), plots off; as the panel has them: Y untransformed,
-        ' term 1 x (function 6), each term of 1 * x + 0, the damping settings, 500 iterations at
-        ' most, alpha 0.05.
+        ' Y C1, X C2; term 2 ln x (function 4); as the panel has them: Y untransformed, term 1 x
+        ' (function 6), each term of 1 * x + 0, the damping settings, 500 iterations at most,
+        ' alpha 0.05, plots off.
         Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_020_CurveFitSF, 20,
             Sub(p)
                 p.Textbox1(1).Text = "1"
                 p.Textbox1(3).Text = "2"
                 p.Combobox1(10).Text = "4"
-                For Each plot In {59, 60, 87, 88, 89, 90}
-                    p.Checkbox1(plot).CheckState = CheckState.Unchecked
-                Next
             End Sub)
         For Each value As Double In {1.008349, 1.997626, 3.001684, 0.021019, 0.014302, 0.049807}
             ReportRun.AssertShows(report, value, 0.000001)

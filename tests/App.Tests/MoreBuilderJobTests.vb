@@ -108,7 +108,7 @@ Public Class MoreBuilderJobTests
         ' Value C3; group 0 terms C1 (type 2) and C2 (type 0) with lower, start and upper bounds;
         ' as the panels have them: the compass search's width 0.1, narrowing by 0.5 to 1E-8; one
         ' annealing stage after it, stopping at a mean absolute error of 0.0001 percent.
-        ' 171 from its menu item, six decimals, plots off.
+        ' 171 from its menu item, six decimals.
         Dim report171 = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_171_Hybrid_1, 171,
             Sub(p)
                 p.Textbox1(1).Text = "3"
@@ -119,9 +119,6 @@ Public Class MoreBuilderJobTests
                 p.Textbox1(9).Text = "0 1 10"
                 p.Combobox1(352).Text = "6"
                 p.Combobox1(354).Text = "6"
-                For Each plot In {362, 363, 364}
-                    p.Checkbox1(plot).CheckState = CheckState.Unchecked
-                Next
             End Sub)
         ' 372 from its menu item: the value and the two terms typed, the rest as its panel starts.
         Dim report372 = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_372_HybridMdl1b, 372,
