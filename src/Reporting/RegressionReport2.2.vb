@@ -328,12 +328,13 @@ Partial Friend NotInheritable Class RegressionReport2
 L0:
         ' Option flags listed in Oh are restored here. A negative entry sets option |index| to 0,
         ' and a positive one sets that option to 1. This runs after success and after a fatal
-        ' error, but not after a form error (L2).
+        ' error, but not after a form error (L2). An entry not yet noted (a run stopped before
+        ' they were) is 0 and has nothing to restore.
         For _currentIndex = 1 To _analysis.NOh
             _innerIndex = _analysis.Oh(_currentIndex)
             If _innerIndex < 0 Then
                 _optionItems(System.Math.Abs(_innerIndex)).Value(0) = 0
-            Else
+            ElseIf _innerIndex > 0 Then
                 _optionItems(_innerIndex).Value(0) = 1
             End If
         Next _currentIndex

@@ -422,12 +422,13 @@ Partial Friend NotInheritable Class ReportBuilder8
 
 L0:
         ' Oh lists cells that were switched while the procedure ran. A negative entry clears cell
-        ' |entry| to 0, and a positive entry sets that cell to 1.
+        ' |entry| to 0, and a positive entry sets that cell to 1. An entry not yet noted (a run
+        ' stopped before they were) is 0 and has nothing to restore.
         For _rowIndex2 = 1 To _regression.NOh
             _crossIndex = _regression.Oh(_rowIndex2)
             If _crossIndex < 0 Then
                 _cells(System.Math.Abs(_crossIndex)).Values(0) = 0
-            Else
+            ElseIf _crossIndex > 0 Then
                 _cells(_crossIndex).Values(0) = 1
             End If
         Next _rowIndex2
