@@ -67,13 +67,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 18.</summary>
-    Friend NotInheritable Class SignTestReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (SignTestReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 19.</summary>
     Friend NotInheritable Class RankSumReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

@@ -250,7 +250,36 @@ Namespace Reporting
                         lines(76) = .ProbabilityPlotCommand(_ProbPlotSubType.FromProcedure, 77, lines)
                     End With
                 Case 18
-                    Throw New NotImplementedException("layout 18 (ExtendedRecordParser) is not in this build")
+                    ' The cells of the several-variable search (14) for one X: the powers of Y
+                    ' (cells 6-12) and of X (13-19), the degrees' designs (42-46) and typed designs.
+                    text = "Variables" & StringTable.GetString(233995) & "Designs"
+                    count = 100
+                    ReDim lines(count)
+                    With calculator
+                        .Push(150, 110)
+                        lines(90) = .BuildHeadingPanel("Variables", 0, 0, 0)
+                        lines(1) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Y", "", 0, 200, 0, 0, "", 0, 0, 0)
+                        lines(3) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "X", "", 0, 200, 0, 0, "", 0, 0, 0)
+                        Dim powers() As String = {"", "1/v^2", "1/v", "1/sqrt(v)", "ln(v)", "sqrt(v)", "v", "v^2"}
+                        For v As Integer = 0 To 1
+                            lines(91 + v) = .BuildHeadingPanel(If(v = 0, "Powers of Y", "Powers of X"), 0, 0, 0)
+                            For k As Integer = 1 To 7
+                                lines(7 * v + 5 + k) = .BuildCheckBox(powers(k), If(k = 6, 1, 0), 0, 0, "", 0, 0)
+                            Next
+                        Next
+                        .Push(150, 110)
+                        lines(95) = .BuildHeadingPanel("Degrees", 0, 0, 0)
+                        For k As Integer = 42 To 46
+                            lines(k) = .BuildSizedButton(_ButtonType.TextBox_3, "Degree " & (k - 41) & " design (0 none, 1-6)", If(k < 44, "4", "0"), 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        Next
+                        lines(96) = .BuildHeadingPanel("Designs (X is U: U U2 ...)", 0, 0, 0)
+                        For k As Integer = 1 To 10
+                            lines(2 * k + 65) = .BuildSizedButton(_ButtonType.TextBox_3, "Numerator " & k, "", 0, 0, 300, 0, 0, "", 0, 0, 0, 0)
+                            lines(2 * k + 66) = .BuildSizedButton(_ButtonType.TextBox_3, "Denominator " & k, "", 0, 0, 300, 0, 0, "", 0, 0, 0, 0)
+                        Next
+                        lines(65) = .BuildButton(_ButtonType.Combo_4, "Models listed", "100", 0, 0, 120, 0, 0, "", 0, 0, 0)
+                        lines(66) = .BuildButton(_ButtonType.Combo_4, "Limit", "0", 0, 0, 120, 0, 0, "", 0, 0, 0)
+                    End With
                 Case 19
                     Throw New NotImplementedException("layout 19 (ExtendedRecordParser) is not in this build")
                 Case 20

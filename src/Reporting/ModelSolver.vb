@@ -127,7 +127,12 @@ Namespace Reporting
 		Private _maxValues() As Double
 		Private _minValues() As Double
 
-		Friend Sub Build(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
+		''' <summary>
+		''' The search of ratio-of-polynomial models. variableCells, where given (the one-response
+		''' search, procedure 18), names the cell of each variable 1 to 5 (0 for none) in place of the
+		''' hidden entry's slices.
+		''' </summary>
+		Friend Sub Build(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm, Optional ByVal variableCells() As Integer = Nothing)
 			Me._cells = cells
 
 			Me._panel = panel
@@ -166,6 +171,7 @@ Namespace Reporting
 			Me._varCount = 0
 			Me._numObs = 0
 			Me._dataCount = CellWriter.GetCount()
+			CellWriter.RefreshNames()
 
 			ReDim Me._varInfo(Me._numVars)
 
@@ -176,7 +182,11 @@ Namespace Reporting
 				' parsed as the index of the cell holding its column number. A column number of 0
 				' leaves the variable unused.
 				tempStr = Mid(StringTable.GetString(925124), Me._i * 2 - 1, 2)
-				Me._varNos(Me._i) = SpecParser.ReadFirstValue(0, Me._cells(CInt(MathHelper.ParseNumber(tempStr))).Values(0))
+				If variableCells Is Nothing Then
+					Me._varNos(Me._i) = SpecParser.ReadFirstValue(0, Me._cells(CInt(MathHelper.ParseNumber(tempStr))).Values(0))
+				ElseIf variableCells(Me._i) > 0 Then
+					Me._varNos(Me._i) = SpecParser.ReadFirstValue(0, Me._cells(variableCells(Me._i)).Values(0))
+				End If
 				If Me._varNos(Me._i) > 0 Then
 					Me._varCount += 1
 					Me._varInfo(Me._varCount).VarNo = Me._varNos(Me._i)
@@ -189,7 +199,8 @@ Namespace Reporting
 				End If
 			Next
 
-			If Me._numObs < 2 Then
+			' The one-response search needs both its variables.
+			If Me._numObs < 2 OrElse (variableCells IsNot Nothing AndAlso Me._varCount < 2) Then
 				Me._errorText = Me._labels(8)
 				GoTo Err2
 			End If

@@ -357,4 +357,26 @@ Public Class SurvivalTests
         ReportRun.AssertShows(report, 6.316272, 0.00001)
     End Sub
 
+    ''' <summary>
+    ''' Ratio-of-polynomials search (18) of C1 on C2 over the powers x and x^2 of X, the degree-1
+    ''' numerator alone (Y = A + B x): with x, Sxx 10, Sxy 6, Syy 6 give R-squared 36 / 60 = 0.6;
+    ''' with x^2 (1, 4, 9, 16, 25), Sxx 374, Sxy 32 give 1024 / 2244 = 0.456328, 76.0547 percent of
+    ''' the best.
+    ''' </summary>
+    <Fact>
+    Public Sub RatioOfPolynomialsSearch()
+        Dim rows()() As String = {({"2", "1"}), ({"4", "2"}), ({"5", "3"}), ({"4", "4"}), ({"5", "5"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_018_CurveFitRPS, 18,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(3).Text = "2"
+                p.Checkbox1(19).CheckState = CheckState.Checked
+                p.Textbox1(42).Text = "1"
+                p.Textbox1(43).Text = "0"
+            End Sub)
+        ReportRun.AssertShows(report, 0.6, 0.000001)
+        ReportRun.AssertShows(report, 0.456328, 0.000001)
+        ReportRun.AssertShows(report, 76.0547, 0.0001)
+    End Sub
+
 End Class
