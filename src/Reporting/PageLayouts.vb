@@ -8,7 +8,8 @@ Namespace Reporting
                 Case 181
                     CommentRecordParser.BuildMetaAnalysis(recordType, text, count, lines, calculator)
                 Case 182
-                    Throw New NotImplementedException("layout 182 (PageLayouts) is not in this build")
+                    ' ROC curves: the panel of the one-sample ROC curve (377), whose builder it runs.
+                    PathRecordParser.Parse(377, text, count, lines, calculator)
                 Case 184
                     Throw New NotImplementedException("layout 184 (PageLayouts) is not in this build")
                 Case 186
