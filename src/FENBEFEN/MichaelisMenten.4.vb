@@ -10,7 +10,7 @@ Namespace FENBEFEN
         ''' group index and finally to 0; since GNum is ByRef, the caller sees that last value.
         ''' NView is a local starting at 0, so the first pass of each loop writes its header.
         ''' </summary>
-        Private Sub WriteSection(ByRef ReportNumber As Integer, ByRef GNum As Integer, ByRef ReportType As CFitType, ByRef Gr As CFGroupType(), ByRef H As HeType, ByRef RH As RulerType())
+        Friend Sub WriteSection(ByRef ReportNumber As Integer, ByRef GNum As Integer, ByRef ReportType As CFitType, ByRef Gr As CFGroupType(), ByRef H As HeType, ByRef RH As RulerType())
             Dim I, J As Integer
             Dim Alf2, R, YYY, StdErr As Double
             Dim StartNum As Integer

@@ -180,7 +180,7 @@ Partial Public NotInheritable Class MichaelisMenten
 
 	End Sub
 
-	Private Sub ShowCurvePlot( _
+	Friend Sub ShowCurvePlot( _
 		ByRef FPT As CFitType, _
 		ByRef CG As CFGroupType(), _
 		ByRef WMFName As String, _

@@ -299,13 +299,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 177.</summary>
-    Friend NotInheritable Class FitReportBuilder
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (FitReportBuilder) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 184.</summary>
     Friend NotInheritable Class BudgetAllocationReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

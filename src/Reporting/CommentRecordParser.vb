@@ -157,7 +157,39 @@ Namespace Reporting
                 Case 176
                     PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonHistogram1_81, False, False, text, count, lines, calculator)
                 Case 177
-                    Throw New NotImplementedException("layout 177 (CommentRecordParser) is not in this build")
+                    ' General curve fit: the cells FitReportBuilder reads, those it shares with the
+                    ' Michaelis-Menten fit (306) in the same cells.
+                    text = "Model" & StringTable.GetString(233995) & "Parameters" & StringTable.GetString(233995) & "Reports"
+                    count = 140
+                    ReDim lines(count)
+                    With calculator
+                        .Push(220, 200)
+                        lines(1) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Y", "", 0, 200, 0, 0, "", 0, 0, 0)
+                        lines(3) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "X", "", 0, 200, 0, 0, "", 0, 0, 0)
+                        lines(92) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Group variable", "", 0, 200, 0, 0, "", 0, 0, 0)
+                        lines(31) = .BuildSizedButton(_ButtonType.TextBox_3, "Model (0 formula, 1-39 built in)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(32) = .BuildSizedButton(_ButtonType.TextBox_3, "Formula (in X and A-J)", "A + B * X", 0, 0, 400, 0, 0, "", 0, 0, 0, 0)
+                        lines(20) = .BuildButton(_ButtonType.Combo_4, "Alpha", "0.05", 0, 0, 110)
+                        lines(15) = .BuildButton(_ButtonType.Combo_4, "Maximum iterations", "100", 0, 0, 110)
+                        lines(16) = .BuildButton(_ButtonType.Combo_4, "Convergence", "0.00000001", 0, 0, 110)
+                        lines(11) = .BuildButton(_ButtonType.Combo_4, "Lambda", "0.04", 0, 0, 110)
+                        lines(12) = .BuildButton(_ButtonType.Combo_4, "Lambda increase", "10", 0, 0, 110)
+                        lines(13) = .BuildButton(_ButtonType.Combo_4, "Lambda decrease", "0.1", 0, 0, 110)
+                        .Push(110, 110)
+                        For j As Integer = 1 To 10
+                            lines(130 + j) = .BuildHeadingPanel(Chr(64 + j), 0, 0, 0)
+                            lines(100 + j) = .BuildSizedButton(_ButtonType.TextBox_3, "Start", "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                            lines(110 + j) = .BuildSizedButton(_ButtonType.TextBox_3, "Lower bound", "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                            lines(120 + j) = .BuildSizedButton(_ButtonType.TextBox_3, "Upper bound", "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        Next
+                        .Push(110, 110)
+                        lines(22) = .BuildCheckBox("Iterations", 1, 0)
+                        lines(5) = .BuildCheckBox("Estimates", 1, 0)
+                        lines(10) = .BuildCheckBox("Analysis of variance", 1, 0)
+                        lines(23) = .BuildCheckBox("Correlations", 0, 0)
+                        lines(24) = .BuildCheckBox("Residuals", 0, 0)
+                        lines(25) = .BuildCheckBox("Function plot", 1, 0)
+                    End With
                 Case 178, 179
                     ' The meta-analyses of independent (178) and paired (179) proportions read one
                     ' cell set: the four count columns of each study, then their options.

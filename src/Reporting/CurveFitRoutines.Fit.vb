@@ -137,5 +137,40 @@ Partial Module CurveFitRoutines
         FitModelInitializer.BindParameterBounds(boundIndex, fit, group, errorFlag)
     End Sub
 
+    Private ReadOnly Formulas As New Dictionary(Of String, List(Of FormulaParser.Token))
+
+    ''' <summary>
+    ''' Parses a model formula in X and the parameters A to J (variables 11 and 1 to 10 of the
+    ''' program). False with errorPos (1-based) where it stops making sense.
+    ''' </summary>
+    Function CompileFormula(ByVal formula As String, ByRef program As List(Of FormulaParser.Token), ByRef errorPos As Integer) As Boolean
+        formula = If(formula, "")
+        If Formulas.TryGetValue(formula, program) Then Return True
+        Dim names As Func(Of String, Integer) = FormulaParser.VariableNumber
+        FormulaParser.VariableNumber = Function(name) If(UCase(name) = "X", 11, If(name.Length = 1 AndAlso UCase(name) >= "A" AndAlso UCase(name) <= "J", Asc(UCase(name)) - 64, 0))
+        Try
+            If Not FormulaParser.Compile(formula, program, errorPos) Then Return False
+        Finally
+            FormulaParser.VariableNumber = names
+        End Try
+        Formulas(formula) = program
+        Return True
+    End Function
+
+    ''' <summary>The value of a model formula at x with parameters beta(1 To 10); missing where it has none.</summary>
+    Function FormulaValue(ByVal formula As String, ByVal beta() As Double, ByVal x As Double) As Double
+        Dim program As List(Of FormulaParser.Token) = Nothing
+        If x = Missing OrElse Not CompileFormula(formula, program, 0) Then Return Missing
+        Dim values(11) As Object
+        For k As Integer = 1 To 10
+            values(k) = If(beta IsNot Nothing AndAlso k <= beta.GetUpperBound(0), beta(k), 0.0#)
+        Next
+        values(11) = x
+        Dim result As Object = FormulaParser.Evaluate(program, values)
+        If Not IsNumeric(result) Then Return Missing
+        Dim value As Double = CDbl(result)
+        Return If(Double.IsNaN(value) OrElse Double.IsInfinity(value), Missing, value)
+    End Function
+
 End Module
 End Namespace

@@ -52,6 +52,27 @@ Partial Module GroupUpdater
                 Dim alpha As Double = If(fit.Alpha > 0 AndAlso fit.Alpha < 1, fit.Alpha, 0.05)
                 halfWidth = Math.Abs(NormalDistribution.Difference(alpha / 2, group.MMCnt - 2)) * Math.Sqrt(dVmax * dVmax * group.VarVmax + dKm * dKm * group.VarKm)
             End If
+        ElseIf fit.FPT.Model1 Is Nothing AndAlso Len(group.Mdl) > 0 Then
+            ' A formula model (the general curve fit): its limits from the estimates' covariance
+            ' (standard errors and correlations) and the formula's slopes in its parameters.
+            yhat = CurveFitRoutines.FormulaValue(group.Mdl, group.Beta, x)
+            If yhat <> Missing AndAlso group.StdErr IsNot Nothing AndAlso group.SumCnt > group.NumParms Then
+                Dim slopes(group.NumParms) As Double
+                Dim beta() As Double = CType(group.Beta.Clone(), Double())
+                For j As Integer = 1 To group.NumParms
+                    Dim stepSize As Double = 0.000001 * Math.Max(Math.Abs(beta(j)), 0.001)
+                    beta(j) += stepSize
+                    slopes(j) = (CurveFitRoutines.FormulaValue(group.Mdl, beta, x) - yhat) / stepSize
+                    beta(j) = group.Beta(j)
+                Next
+                Dim variance As Double = 0
+                For i As Integer = 1 To group.NumParms
+                    For j As Integer = 1 To group.NumParms
+                        variance += slopes(i) * slopes(j) * group.Corr(i, j) * group.StdErr(i) * group.StdErr(j)
+                    Next
+                Next
+                halfWidth = Math.Abs(NormalDistribution.TCrit(group.Alpha / 2, group.SumCnt - group.NumParms)) * Math.Sqrt(Math.Max(variance, 0))
+            End If
         Else
             yhat = ModelValue(fit, group.Beta, x)
         End If

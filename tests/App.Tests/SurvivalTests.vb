@@ -379,4 +379,23 @@ Public Class SurvivalTests
         ReportRun.AssertShows(report, 76.0547, 0.0001)
     End Sub
 
+    ''' <summary>
+    ''' General curve fit (177) of C1 on C2 by the formula A + B * X, from the start values 0: the
+    ''' least squares line, Sxx 10, Sxy 6, Syy 6: B 0.6, A 4 - 0.6 * 3 = 2.2, error sum of squares
+    ''' 6 - 3.6 = 2.4, mean square 0.8, standard errors sqrt(0.8 / 10) = 0.282843 and
+    ''' sqrt(0.8 (1 / 5 + 9 / 10)) = 0.938083, R-squared 0.6.
+    ''' </summary>
+    <Fact>
+    Public Sub GeneralCurveFit()
+        Dim rows()() As String = {({"2", "1"}), ({"4", "2"}), ({"5", "3"}), ({"4", "4"}), ({"5", "5"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_177_CurveFitGen_1, 177,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(3).Text = "2"
+            End Sub)
+        For Each value As Double In {0.6, 2.2, 2.4, 0.282843, 0.938083}
+            ReportRun.AssertShows(report, value, 0.00001)
+        Next
+    End Sub
+
 End Class
