@@ -579,13 +579,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 46: the class is here, its entry is not.</summary>
-    Partial Class GridBuilder
-        Friend Sub BuildGrid(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (GridBuilder) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 86: the class is here, its entry is not.</summary>
     Partial Class SampleBuffer
         Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
