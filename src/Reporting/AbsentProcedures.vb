@@ -187,13 +187,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedures 48, 53.</summary>
-    Friend NotInheritable Class ReportBuilder10
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder10) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 50.</summary>
     Friend NotInheritable Class FitEngine
         Friend Sub RunFit(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

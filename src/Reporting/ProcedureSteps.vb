@@ -126,5 +126,28 @@ Module ProcedureSteps
         Return ReportSettings.Columns(varNo)
     End Function
 
+    ''' <summary>
+    ''' A titled matrix, eight columns a block: its column names, then a row per row name.
+    ''' </summary>
+    Sub WriteMatrix(ByVal title As String, ByVal rowNames() As String, ByVal columnNames() As String, ByVal values(,) As Double, ByRef he As ReportTypes.HeType, ByRef rulers() As ReportTypes.RulerType)
+        WriteTitle(title, "", "", he, rulers)
+        For first As Integer = 1 To columnNames.Length - 1 Step 8
+            Dim last As Integer = Math.Min(first + 7, columnNames.Length - 1)
+            Dim heading As New List(Of Object) From {""}
+            For j As Integer = first To last
+                heading.Add(columnNames(j))
+            Next j
+            WriteHeading(heading.ToArray(), he)
+            For i As Integer = 1 To rowNames.Length - 1
+                Dim row As New List(Of Object) From {rowNames(i)}
+                For j As Integer = first To last
+                    row.Add(values(i, j))
+                Next j
+                WriteCells(row.ToArray(), he)
+            Next i
+        Next first
+        ReportPrinter.WriteBlankLine(he)
+    End Sub
+
 End Module
 End Namespace

@@ -6,6 +6,14 @@ Imports Reporting
 ''' </summary>
 Public Class AnovaMultivariateTests
 
+    ''' <summary>An item of the menu of a panel opened from the navigator (the correlation matrix's), where 47 and 53 are reached.</summary>
+    Private Shared Function OnPanelMenu(ByVal item As Func(Of FENBEFEN.PanelFrm, ToolStripMenuItem)) As Func(Of FENBEFEN.PassForm, ToolStripMenuItem)
+        Return Function(n)
+                   n.P_056_CorrMat_1.PerformClick()
+                   Return item(ReportSettings.PanelForms(56))
+               End Function
+    End Function
+
     ''' <summary>
     ''' Discriminant analysis (46) of three groups of four on two variables, group means (2, 2),
     ''' (4, 4), (6, 6): W = 6 I, B = 32 J, so W^-1 B has the eigenvalue 64 / 6 = 10.666667 (the
@@ -32,6 +40,31 @@ Public Class AnovaMultivariateTests
         ReportRun.AssertShows(report, -24, 0.000001)
         ReportRun.AssertShows(report, 99.98766, 0.00001)
         ReportRun.AssertShows(report, 0.012339, 0.000001)
+    End Sub
+
+    ''' <summary>
+    ''' Principal components (53) of three variables of six rows, on their correlation matrix
+    ''' (r12 0.956260, r13 0.839274, r23 0.939120): eigenvalues 2.824052, 0.161359 and 0.014589
+    ''' (by Jacobi rotations), the first 94.135068% of the total 3; the first component's score of
+    ''' the first row, stored in C5, is the standardized row times the first eigenvector over
+    ''' sqrt(2.824052): 1.295205 (eigenvector signs as the decomposition gives them).
+    ''' </summary>
+    <Fact>
+    Public Sub PrincipalComponents()
+        Dim rows()() As String = {({"2", "4", "1"}), ({"3", "5", "3"}), ({"5", "6", "2"}), ({"6", "9", "5"}), ({"8", "9", "4"}), ({"9", "12", "6"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, OnPanelMenu(Function(m) m.P_053_PCA), 53,
+            Sub(p)
+                p.Textbox1(1).Text = "1 2 3"
+                p.Combobox1(7).Text = "100"
+                p.Textbox1(35).Text = "5"
+                p.Textbox1(36).Text = ""
+            End Sub)
+        ReportRun.AssertShows(report, 0.95626, 0.000001)
+        ReportRun.AssertShows(report, 2.824052, 0.000001)
+        ReportRun.AssertShows(report, 0.161359, 0.000001)
+        ReportRun.AssertShows(report, 0.014589, 0.000001)
+        ReportRun.AssertShows(report, 94.135068, 0.000001)
+        Assert.Equal(1.295205, CDbl(AppContext.ActiveDocument.Grid.DataSheet.GetText(0, 4)), 6)
     End Sub
 
 End Class
