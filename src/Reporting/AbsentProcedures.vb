@@ -390,20 +390,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 154.</summary>
-    Friend NotInheritable Class ReportBuilder18
-        Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder18) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 155.</summary>
-    Friend NotInheritable Class T2Reporter
-        Friend Sub Build(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (T2Reporter) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 177.</summary>
     Friend NotInheritable Class FitReportBuilder
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

@@ -149,5 +149,67 @@ Module ProcedureSteps
         ReportPrinter.WriteBlankLine(he)
     End Sub
 
+    ''' <summary>
+    ''' The rows the filter allows where every column of varNos holds a number and, when groupVarNo
+    ''' is not 0, that column a value: each row's numbers (0-based, in the order of varNos) into
+    ''' cases and its group value into groups. Returns the count.
+    ''' </summary>
+    Function ReadCases(ByVal varNos() As Integer, ByVal groupVarNo As Integer, ByRef cases As List(Of Double()), ByRef groups As List(Of Object)) As Integer
+        cases = New List(Of Double())
+        groups = New List(Of Object)
+        Dim cell As DataTypes.ValueType
+        cell.InternalType = FENBEFEN.Enums._InternalType.Numeric
+        Dim group As DataTypes.ValueType
+        group.VarNo = groupVarNo
+        If groupVarNo > 0 Then CellWriter.PrepareVariable(group)
+        For row As Integer = 1 To CellWriter.GetCount()
+            If Not FilterEngine.IsRowAllowed(row) Then Continue For
+            Dim values(varNos.Length - 1) As Double
+            Dim complete As Boolean = True
+            For k As Integer = 0 To varNos.Length - 1
+                cell.VarNo = varNos(k)
+                cell.Row = row
+                Dim value As Object = CellWriter.GetValue(cell)
+                If cell.IsMissing OrElse Not IsNumeric(value) Then complete = False : Exit For
+                values(k) = CDbl(value)
+            Next k
+            Dim level As Object = Nothing
+            If complete AndAlso groupVarNo > 0 Then
+                group.Row = row
+                level = CellWriter.GetValue(group)
+                complete = Not group.IsMissing
+            End If
+            If complete Then
+                cases.Add(values)
+                groups.Add(level)
+            End If
+        Next row
+        Return cases.Count
+    End Function
+
+    ''' <summary>The means of the cases and their sums of squares and cross-products about them.</summary>
+    Function CrossProducts(ByVal cases As IEnumerable(Of Double()), ByVal size As Integer, ByRef means() As Double) As MathNet.Numerics.LinearAlgebra.Matrix(Of Double)
+        ReDim means(size - 1)
+        Dim n As Integer = 0
+        For Each values As Double() In cases
+            n += 1
+            For k As Integer = 0 To size - 1
+                means(k) += values(k)
+            Next k
+        Next values
+        For k As Integer = 0 To size - 1
+            means(k) /= Math.Max(n, 1)
+        Next k
+        Dim result = MathNet.Numerics.LinearAlgebra.Matrix(Of Double).Build.Dense(size, size)
+        For Each values As Double() In cases
+            For i As Integer = 0 To size - 1
+                For j As Integer = 0 To size - 1
+                    result(i, j) += (values(i) - means(i)) * (values(j) - means(j))
+                Next j
+            Next i
+        Next values
+        Return result
+    End Function
+
 End Module
 End Namespace

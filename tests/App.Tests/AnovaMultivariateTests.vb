@@ -67,4 +67,40 @@ Public Class AnovaMultivariateTests
         Assert.Equal(1.295205, CDbl(AppContext.ActiveDocument.Grid.DataSheet.GetText(0, 4)), 6)
     End Sub
 
+    ''' <summary>
+    ''' One-sample Hotelling T-squared (155) of (2, 3), (4, 5), (3, 7), (5, 6), (6, 9) against the
+    ''' means (3, 5): means (4, 6), S = [[2.5, 2.25], [2.25, 5]], T2 = 5 d' S^-1 d = 2.025316 and
+    ''' F = 3 T2 / 8 = 0.759494 on 2 and 3 df.
+    ''' </summary>
+    <Fact>
+    Public Sub OneSampleHotelling()
+        Dim rows()() As String = {({"2", "3"}), ({"4", "5"}), ({"3", "7"}), ({"5", "6"}), ({"6", "9"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_155_Hotell1_2, 155,
+            Sub(p)
+                p.Textbox1(1).Text = "1 2"
+                p.Textbox1(2).Text = "3 5"
+                p.Textbox1(3).Text = "6"
+            End Sub)
+        ReportRun.AssertShows(report, 2.025316, 0.0000005)
+        ReportRun.AssertShows(report, 0.759494, 0.0000005)
+    End Sub
+
+    ''' <summary>
+    ''' Two-sample Hotelling T-squared (154): the five rows above as group 1 and (5, 6), (7, 9),
+    ''' (6, 8), (8, 11) as group 2 (means (6.5, 8.5)), pooled S from the summed cross-products over
+    ''' 7: T2 = 20 / 9 d' S^-1 d = 7.255390 and F = 6 T2 / 14 = 3.109453 on 2 and 6 df.
+    ''' </summary>
+    <Fact>
+    Public Sub TwoSampleHotelling()
+        Dim rows()() As String = {({"2", "3", "1"}), ({"4", "5", "1"}), ({"3", "7", "1"}), ({"5", "6", "1"}), ({"6", "9", "1"}), ({"5", "6", "2"}), ({"7", "9", "2"}), ({"6", "8", "2"}), ({"8", "11", "2"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_154_Hotell2_2, 154,
+            Sub(p)
+                p.Textbox1(1).Text = "1 2"
+                p.Textbox1(2).Text = "3"
+                p.Textbox1(3).Text = "6"
+            End Sub)
+        ReportRun.AssertShows(report, 7.25539, 0.0000005)
+        ReportRun.AssertShows(report, 3.109453, 0.0000005)
+    End Sub
+
 End Class
