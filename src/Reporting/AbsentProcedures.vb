@@ -180,13 +180,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 47.</summary>
-    Friend NotInheritable Class ReportBuilder30
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder30) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 50.</summary>
     Friend NotInheritable Class FitEngine
         Friend Sub RunFit(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

@@ -211,5 +211,17 @@ Module ProcedureSteps
         Return result
     End Function
 
+    ''' <summary>The matrix with a row and a column 0 in front, as WriteMatrix counts from 1.</summary>
+    Function OneBased(ByVal matrix As MathNet.Numerics.LinearAlgebra.Matrix(Of Double)) As Double(,)
+        Dim result(matrix.RowCount, matrix.ColumnCount) As Double
+        For i As Integer = 0 To matrix.RowCount - 1
+            For j As Integer = 0 To matrix.ColumnCount - 1
+                result(i + 1, j + 1) = matrix(i, j)
+            Next j
+        Next i
+        Return result
+    End Function
+
+
 End Module
 End Namespace

@@ -103,4 +103,23 @@ Public Class AnovaMultivariateTests
         ReportRun.AssertShows(report, 3.109453, 0.0000005)
     End Sub
 
+    ''' <summary>
+    ''' Box's M (47) of two groups of five on two variables: S1 = [[2.5, 2.75], [2.75, 5]], S2 =
+    ''' [[2.5, 2.75], [2.75, 3.7]], M = 8 ln|S| - 4 ln|S1| - 4 ln|S2| = 1.101196, chi-square
+    ''' M (1 - c1) = 0.802956 on 3 df and F 0.267734 (Box's scale factors worked separately).
+    ''' </summary>
+    <Fact>
+    Public Sub EqualCovariancesBoxsM()
+        Dim rows()() As String = {({"1", "2", "3"}), ({"1", "4", "5"}), ({"1", "3", "7"}), ({"1", "5", "6"}), ({"1", "6", "9"}), ({"2", "5", "6"}), ({"2", "7", "9"}), ({"2", "6", "8"}), ({"2", "8", "11"}), ({"2", "9", "10"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, OnPanelMenu(Function(m) m.P_047_ECov), 47,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(2).Text = "2 3"
+            End Sub)
+        ReportRun.AssertShows(report, 2.75, 0.0000005)
+        ReportRun.AssertShows(report, 1.101196, 0.0000005)
+        ReportRun.AssertShows(report, 0.802956, 0.0000005)
+        ReportRun.AssertShows(report, 0.267734, 0.0000005)
+    End Sub
+
 End Class
