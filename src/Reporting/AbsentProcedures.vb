@@ -18,13 +18,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 4.</summary>
-    Friend NotInheritable Class ReportBuilder4
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder4) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 6.</summary>
     Friend NotInheritable Class DendrogramBuilder
         Friend Sub BuildClusterPlot(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

@@ -12,7 +12,15 @@ Namespace Reporting
                 Case 3
                     Throw New NotImplementedException("layout 3 (BasicRecordParser) is not in this build")
                 Case 4
-                    Throw New NotImplementedException("layout 4 (BasicRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 3
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Responses", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Factor", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                    End With
                 Case 5
                     Throw New NotImplementedException("layout 5 (BasicRecordParser) is not in this build")
                 Case 6

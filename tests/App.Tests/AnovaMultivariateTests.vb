@@ -122,4 +122,28 @@ Public Class AnovaMultivariateTests
         ReportRun.AssertShows(report, 0.267734, 0.0000005)
     End Sub
 
+    ''' <summary>
+    ''' One-way MANOVA (4) of two responses over three groups of four: E = [[15, 9], [9, 21]],
+    ''' H = [[72, 56], [56, 50.666667]]: Wilks' lambda |E| / |E + H| = 0.154076 with Rao's F
+    ''' 6.190445 on 4 and 16 df, Pillai's trace 0.917495 (F 3.814050), Hotelling-Lawley 5.025806,
+    ''' Roy's largest root 4.931615; the first response's F (72 / 2) / (15 / 9) = 21.6.
+    ''' </summary>
+    <Fact>
+    Public Sub OneWayManova()
+        Dim rows()() As String = {({"2", "3", "1"}), ({"4", "5", "1"}), ({"3", "7", "1"}), ({"5", "6", "1"}), ({"5", "6", "2"}), ({"7", "9", "2"}), ({"6", "8", "2"}), ({"8", "11", "2"}), ({"9", "8", "3"}), ({"10", "12", "3"}), ({"8", "10", "3"}), ({"11", "11", "3"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_004_MANOVA_2, 4,
+            Sub(p)
+                p.Textbox1(1).Text = "1 2"
+                p.Textbox1(2).Text = "3"
+                p.Textbox1(3).Text = "6"
+            End Sub)
+        ReportRun.AssertShows(report, 0.154076, 0.0000005)
+        ReportRun.AssertShows(report, 6.190445, 0.0000005)
+        ReportRun.AssertShows(report, 0.917495, 0.0000005)
+        ReportRun.AssertShows(report, 3.81405, 0.0000005)
+        ReportRun.AssertShows(report, 5.025806, 0.0000005)
+        ReportRun.AssertShows(report, 4.931615, 0.0000005)
+        ReportRun.AssertShows(report, 21.6, 0.0000005)
+    End Sub
+
 End Class
