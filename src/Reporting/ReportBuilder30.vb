@@ -45,7 +45,7 @@ Friend NotInheritable Class ReportBuilder30
                 n(i) = members.Count
                 Dim sums = ProcedureSteps.CrossProducts(members, count, means(i))
                 pooled += sums
-                covariances(i) = sums / (n(i) - 1)
+                covariances(i) = sums
             Next i
             Dim total As Integer = n.Sum()
             If g < 2 Or n.Min() <= count Then
@@ -53,6 +53,9 @@ Friend NotInheritable Class ReportBuilder30
                 Return
             End If
             pooled /= total - g
+            For i As Integer = 0 To g - 1
+                covariances(i) /= n(i) - 1
+            Next i
             Dim m As Double = (total - g) * Math.Log(pooled.Determinant())
             Dim inverses, squares As Double
             For i As Integer = 0 To g - 1
