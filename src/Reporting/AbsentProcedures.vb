@@ -4,13 +4,6 @@
 ' throws NotImplementedException naming its procedure until the class is written.
 Namespace Reporting
 
-    ''' <summary>Procedure 1.</summary>
-    Friend NotInheritable Class FactorialAnovaReport
-        Friend Sub RenderChart(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (FactorialAnovaReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 3.</summary>
     Friend NotInheritable Class AlignmentTable
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

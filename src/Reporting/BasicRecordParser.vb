@@ -6,7 +6,15 @@ Namespace Reporting
         Public Sub Parse(ByRef recordType As Integer, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
             Select Case recordType
                 Case 1
-                    Throw New NotImplementedException("layout 1 (BasicRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 3
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Responses", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(2) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Factors", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                    End With
                 Case 2
                     Throw New NotImplementedException("layout 2 (BasicRecordParser) is not in this build")
                 Case 3

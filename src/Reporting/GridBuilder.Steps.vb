@@ -123,6 +123,7 @@ Partial Friend NotInheritable Class GridBuilder
             _valueTypes(k) = _factors(k).Var
             RowNames(k) = ProcedureSteps.VariableName(_factors(k).Var.VarNo)
         Next k
+        _factorList(1).Var.InternalType = FENBEFEN.Enums._InternalType.TextOrNumeric
         _valueTypes(_dataSetIndex) = _factorList(1).Var
         RowNames(_dataSetIndex) = ProcedureSteps.VariableName(_factorList(1).Var.VarNo)
         _graphLabel = RowNames(_dataSetIndex)

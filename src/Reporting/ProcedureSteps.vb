@@ -161,6 +161,7 @@ Module ProcedureSteps
         cell.InternalType = FENBEFEN.Enums._InternalType.Numeric
         Dim group As DataTypes.ValueType
         group.VarNo = groupVarNo
+        group.InternalType = FENBEFEN.Enums._InternalType.TextOrNumeric
         If groupVarNo > 0 Then CellWriter.PrepareVariable(group)
         For row As Integer = 1 To CellWriter.GetCount()
             If Not FilterEngine.IsRowAllowed(row) Then Continue For

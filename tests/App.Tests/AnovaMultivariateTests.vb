@@ -146,4 +146,28 @@ Public Class AnovaMultivariateTests
         ReportRun.AssertShows(report, 21.6, 0.0000005)
     End Sub
 
+    ''' <summary>
+    ''' Two-factor analysis of variance (1) of an unbalanced 2 x 2 layout (cells 3 5 | 4 6 5 | 7 9 |
+    ''' 10 12): residual sum of squares 8 on 5 df; Type III sums of squares, worked by solving the
+    ''' effect-coded normal equations with and without each term: A 54.545455 (F 34.090909),
+    ''' B 8.727273 (F 5.454545), A*B 2.181818 (F 1.363636).
+    ''' </summary>
+    <Fact>
+    Public Sub FactorialAnalysisOfVariance()
+        Dim rows()() As String = {({"3", "a", "x"}), ({"5", "a", "x"}), ({"4", "a", "y"}), ({"6", "a", "y"}), ({"5", "a", "y"}), ({"7", "b", "x"}), ({"9", "b", "x"}), ({"10", "b", "y"}), ({"12", "b", "y"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_001_ANOVA, 1,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(2).Text = "2 3"
+                p.Textbox1(3).Text = "6"
+            End Sub)
+        ReportRun.AssertShows(report, 54.545455, 0.0000005)
+        ReportRun.AssertShows(report, 34.090909, 0.0000005)
+        ReportRun.AssertShows(report, 8.727273, 0.0000005)
+        ReportRun.AssertShows(report, 5.454545, 0.0000005)
+        ReportRun.AssertShows(report, 2.181818, 0.0000005)
+        ReportRun.AssertShows(report, 1.363636, 0.0000005)
+        ReportRun.AssertShows(report, 1.6, 0.0000005)
+    End Sub
+
 End Class
