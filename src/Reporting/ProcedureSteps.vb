@@ -224,5 +224,31 @@ Module ProcedureSteps
     End Function
 
 
+    ''' <summary>
+    ''' Wilks' lambda, Pillai's trace, the Hotelling-Lawley trace and Roy's largest root of an
+    ''' effect's hypothesis matrix h on q degrees of freedom against the error matrix e on errorDf,
+    ''' each with its F approximation, a row each under the effect's name.
+    ''' </summary>
+    Sub WriteMultivariateTests(ByVal effect As String, ByVal h As MathNet.Numerics.LinearAlgebra.Matrix(Of Double), ByVal e As MathNet.Numerics.LinearAlgebra.Matrix(Of Double), ByVal q As Integer, ByVal errorDf As Integer, ByVal valueFormat As String, ByRef he As ReportTypes.HeType)
+        Dim p As Integer = h.RowCount
+        Dim roots() As Double = e.Solve(h).Evd().EigenValues.Select(Function(z) z.Real).OrderByDescending(Function(z) z).ToArray()
+        Dim s As Integer = Math.Min(p, q)
+        Dim m As Double = (Math.Abs(p - q) - 1) / 2.0#, n As Double = (errorDf - p - 1) / 2.0#
+        Dim wilks As Double = e.Determinant() / (e + h).Determinant()
+        Dim pillai As Double = roots.Sum(Function(z) z / (1 + z))
+        Dim lawley As Double = roots.Sum()
+        Dim t As Double = If(p * p + q * q - 5 > 0, Math.Sqrt((p * p * q * q - 4) / (p * p + q * q - 5.0#)), 1.0#)
+        Dim raoDf2 As Double = (errorDf + q - (p + q + 1) / 2.0#) * t - (p * q - 2) / 2.0#
+        Dim r As Integer = Math.Max(p, q)
+        Dim rows(,) As Object = {{"Wilks' lambda", wilks, (1 - wilks ^ (1 / t)) / wilks ^ (1 / t) * raoDf2 / (p * q), p * q, raoDf2},
+            {"Pillai's trace", pillai, (2 * n + s + 1) / (2 * m + s + 1) * pillai / (s - pillai), s * (2 * m + s + 1), s * (2 * n + s + 1)},
+            {"Hotelling-Lawley trace", lawley, 2 * (s * n + 1) * lawley / (s * s * (2 * m + s + 1)), s * (2 * m + s + 1), 2 * (s * n + 1)},
+            {"Roy's largest root", roots(0), roots(0) * (errorDf - r + q) / r, r, errorDf - r + q}}
+        For k As Integer = 0 To 3
+            WriteCells(New Object() {If(k = 0, effect, ""), rows(k, 0), ValueFormatter.FormatValue(CDbl(rows(k, 1)), valueFormat), ValueFormatter.FormatValue(CDbl(rows(k, 2)), valueFormat), rows(k, 3), rows(k, 4),
+                ValueFormatter.FormatValue(1 - NormalDistribution.ComputeRatio(CDbl(rows(k, 2)), CDbl(rows(k, 3)), CDbl(rows(k, 4))), valueFormat)}, he)
+        Next k
+    End Sub
+
 End Module
 End Namespace

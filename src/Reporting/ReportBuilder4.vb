@@ -4,7 +4,7 @@ Namespace Reporting
 ''' over the groups of the factor (cell 2), on the rows the filter allows with every value
 ''' present: the hypothesis (between-group) and error (within-group) cross-product matrices H and
 ''' E, Wilks' lambda, Pillai's trace, the Hotelling-Lawley trace and Roy's largest root of E^-1 H
-''' with their F approximations, and each response's analysis of variance; decimals cell 3.
+''' with their F approximations (ProcedureSteps.WriteMultivariateTests), and each response's analysis of variance; decimals cell 3.
 ''' </summary>
 Friend NotInheritable Class ReportBuilder4
 
@@ -50,15 +50,6 @@ Friend NotInheritable Class ReportBuilder4
                 e += ProcedureSteps.CrossProducts(members, p, groupMeans(i))
             Next i
             Dim h = t - e
-            Dim roots() As Double = e.Solve(h).Evd().EigenValues.Select(Function(z) z.Real).OrderByDescending(Function(z) z).ToArray()
-            Dim s As Integer = Math.Min(p, q)
-            Dim m As Double = (Math.Abs(p - q) - 1) / 2.0#, n As Double = (errorDf - p - 1) / 2.0#
-            Dim wilks As Double = e.Determinant() / t.Determinant()
-            Dim pillai As Double = roots.Sum(Function(z) z / (1 + z))
-            Dim lawley As Double = roots.Sum()
-            Dim tRao As Double = If(p * p + q * q - 5 > 0, Math.Sqrt((p * p * q * q - 4) / (p * p + q * q - 5.0#)), 1.0#)
-            Dim raoDf2 As Double = (errorDf + q - (p + q + 1) / 2.0#) * tRao - (p * q - 2) / 2.0#
-            Dim r As Integer = Math.Max(p, q)
 
             ProcedureSteps.BeginReport(panel, HeData, Rulers)
             ProcedureSteps.WriteTitle(Labels(1), "Multivariate analysis of variance", ProcedureSteps.VariableName(factor(1).Var.VarNo), HeData, Rulers)
@@ -67,11 +58,8 @@ Friend NotInheritable Class ReportBuilder4
                 ProcedureSteps.WriteCells(New Object() {levels(i), counts(i)}.Concat(groupMeans(i).Select(Function(v) CObj(ValueFormatter.FormatValue(v, valueFormat)))).ToArray(), HeData)
             Next i
             ReportPrinter.WriteBlankLine(HeData)
-            ProcedureSteps.WriteHeading(New Object() {"Test", "Value", "F", "DF1", "DF2", "Prob"}, HeData)
-            WriteTest("Wilks' lambda", wilks, (1 - wilks ^ (1 / tRao)) / wilks ^ (1 / tRao) * raoDf2 / (p * q), p * q, raoDf2, valueFormat)
-            WriteTest("Pillai's trace", pillai, (2 * n + s + 1) / (2 * m + s + 1) * pillai / (s - pillai), s * (2 * m + s + 1), s * (2 * n + s + 1), valueFormat)
-            WriteTest("Hotelling-Lawley trace", lawley, 2 * (s * n + 1) * lawley / (s * s * (2 * m + s + 1)), s * (2 * m + s + 1), 2 * (s * n + 1), valueFormat)
-            WriteTest("Roy's largest root", roots(0), roots(0) * (errorDf - r + q) / r, r, errorDf - r + q, valueFormat)
+            ProcedureSteps.WriteHeading(New Object() {"Effect", "Test", "Value", "F", "DF1", "DF2", "Prob"}, HeData)
+            ProcedureSteps.WriteMultivariateTests(ProcedureSteps.VariableName(factor(1).Var.VarNo), h, e, q, errorDf, valueFormat, HeData)
             ReportPrinter.WriteBlankLine(HeData)
             ProcedureSteps.WriteHeading(New Object() {"Response", "Source", "DF", "Sum of Squares", "Mean Square", "F", "Prob"}, HeData)
             For k As Integer = 0 To p - 1
@@ -87,12 +75,6 @@ Friend NotInheritable Class ReportBuilder4
             StringSplitter.ShowFatalError()
             ReportPrinter.RefreshPageDisplay(True)
         End Try
-    End Sub
-
-    ''' <summary>One multivariate test's row: its value and F on df1 and df2 with the upper probability.</summary>
-    Private Sub WriteTest(ByVal name As String, ByVal value As Double, ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double, ByVal valueFormat As String)
-        ProcedureSteps.WriteCells(New Object() {name, ValueFormatter.FormatValue(value, valueFormat), ValueFormatter.FormatValue(f, valueFormat), df1, df2,
-            ValueFormatter.FormatValue(1 - NormalDistribution.ComputeRatio(f, df1, df2), valueFormat)}, HeData)
     End Sub
 
 End Class
