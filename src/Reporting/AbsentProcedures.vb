@@ -327,13 +327,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 108.</summary>
-    Friend NotInheritable Class HotellingReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (HotellingReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 120.</summary>
     Friend NotInheritable Class MosaicPlotData
         Friend Sub Generate(ByVal formType As FENBEFEN.Enums._FormType, ByVal formOption As ReportWriter4.FormOption, ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

@@ -170,4 +170,35 @@ Public Class AnovaMultivariateTests
         ReportRun.AssertShows(report, 1.6, 0.0000005)
     End Sub
 
+    ''' <summary>
+    ''' Repeated measures (108): two groups of three subjects measured at three times, one row a
+    ''' measurement. The usual split-plot sums of squares: groups 2 (F 0.642857 against subjects
+    ''' 12.444444), time 24.777778 (F 44.6), group*time 7 (F 12.6) against 2.222222 on 8 df;
+    ''' the pooled covariance of the times gives the Geisser-Greenhouse epsilon 0.609756 and the
+    ''' Huynh-Feldt 0.956140 (the double-centred formulas worked separately).
+    ''' </summary>
+    <Fact>
+    Public Sub RepeatedMeasuresAnalysis()
+        Dim values = {({"g1", "s1", "3", "5", "7"}), ({"g1", "s2", "4", "6", "9"}), ({"g1", "s3", "2", "5", "6"}), ({"g2", "s4", "5", "6", "6"}), ({"g2", "s5", "6", "8", "7"}), ({"g2", "s6", "4", "5", "6"})}
+        Dim rows()() As String = values.SelectMany(Function(v) Enumerable.Range(1, 3).Select(Function(t) New String() {v(1 + t), v(1), CStr(t), v(0)})).ToArray()
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_108_RMANOVA, 108,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(11).Text = "2"
+                p.Textbox1(14).Text = "3"
+                p.Textbox1(2).Text = "4"
+                For Each field As Integer In {5, 8, 17, 20}
+                    p.Textbox1(field).Text = ""
+                Next
+            End Sub)
+        ReportRun.AssertShows(report, 0.642857, 0.0000005)
+        ReportRun.AssertShows(report, 12.444444, 0.0000005)
+        ReportRun.AssertShows(report, 24.777778, 0.0000005)
+        ReportRun.AssertShows(report, 44.6, 0.0000005)
+        ReportRun.AssertShows(report, 12.6, 0.0000005)
+        ReportRun.AssertShows(report, 2.222222, 0.0000005)
+        ReportRun.AssertShows(report, 0.609756, 0.0000005)
+        ReportRun.AssertShows(report, 0.95614, 0.0000005)
+    End Sub
+
 End Class
