@@ -4,13 +4,6 @@
 ' throws NotImplementedException naming its procedure until the class is written.
 Namespace Reporting
 
-    ''' <summary>Procedure 3.</summary>
-    Friend NotInheritable Class AlignmentTable
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (AlignmentTable) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 6.</summary>
     Friend NotInheritable Class DendrogramBuilder
         Friend Sub BuildClusterPlot(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

@@ -18,7 +18,16 @@ Namespace Reporting
                 Case 2
                     Throw New NotImplementedException("layout 2 (BasicRecordParser) is not in this build")
                 Case 3
-                    Throw New NotImplementedException("layout 3 (BasicRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 4
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Factors", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Frequency variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Model order", "2", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(4) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                    End With
                 Case 4
                     text = "Variables"
                     count = 3

@@ -201,4 +201,28 @@ Public Class AnovaMultivariateTests
         ReportRun.AssertShows(report, 0.95614, 0.0000005)
     End Sub
 
+    ''' <summary>
+    ''' Log-linear models (3) of a 2 x 2 x 2 table of counts (20 15 10 25 12 18 30 8, a frequency
+    ''' column): G2 of the equal-cells model 23.104189 (7 df), of independence 22.350222 (4 df,
+    ''' margins' products), of no three-way effect 16.614550 with Pearson 16.308778 (1 df) and the
+    ''' first cell's expected count 14.205947 (iterative fitting of the two-way margins worked
+    ''' separately).
+    ''' </summary>
+    <Fact>
+    Public Sub LogLinearModels()
+        Dim counts = {20, 15, 10, 25, 12, 18, 30, 8}
+        Dim rows()() As String = Enumerable.Range(0, 8).Select(Function(c) New String() {CStr(c \ 4), CStr((c \ 2) Mod 2), CStr(c Mod 2), CStr(counts(c))}).ToArray()
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_003_LogLin1b, 3,
+            Sub(p)
+                p.Textbox1(1).Text = "1 2 3"
+                p.Textbox1(2).Text = "4"
+                p.Textbox1(4).Text = "6"
+            End Sub)
+        ReportRun.AssertShows(report, 23.104189, 0.0000005)
+        ReportRun.AssertShows(report, 22.350222, 0.0000005)
+        ReportRun.AssertShows(report, 16.61455, 0.0000005)
+        ReportRun.AssertShows(report, 16.308778, 0.0000005)
+        ReportRun.AssertShows(report, 14.205947, 0.0000005)
+    End Sub
+
 End Class
