@@ -159,13 +159,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 50.</summary>
-    Friend NotInheritable Class FitEngine
-        Friend Sub RunFit(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (FitEngine) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 54.</summary>
     Friend NotInheritable Class PlotReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

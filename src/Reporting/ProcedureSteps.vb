@@ -152,9 +152,10 @@ Module ProcedureSteps
     ''' <summary>
     ''' The rows the filter allows where every column of varNos holds a number and, when groupVarNo
     ''' is not 0, that column a value: each row's numbers (0-based, in the order of varNos) into
-    ''' cases and its group value into groups. Returns the count.
+    ''' cases, its group value into groups and, when a list is given, its row into rowNumbers.
+    ''' Returns the count.
     ''' </summary>
-    Function ReadCases(ByVal varNos() As Integer, ByVal groupVarNo As Integer, ByRef cases As List(Of Double()), ByRef groups As List(Of Object)) As Integer
+    Function ReadCases(ByVal varNos() As Integer, ByVal groupVarNo As Integer, ByRef cases As List(Of Double()), ByRef groups As List(Of Object), Optional ByVal rowNumbers As List(Of Integer) = Nothing) As Integer
         cases = New List(Of Double())
         groups = New List(Of Object)
         Dim cell As DataTypes.ValueType
@@ -183,6 +184,7 @@ Module ProcedureSteps
             If complete Then
                 cases.Add(values)
                 groups.Add(level)
+                If rowNumbers IsNot Nothing Then rowNumbers.Add(row)
             End If
         Next row
         Return cases.Count

@@ -225,4 +225,29 @@ Public Class AnovaMultivariateTests
         ReportRun.AssertShows(report, 14.205947, 0.0000005)
     End Sub
 
+    ''' <summary>
+    ''' Item response analysis (50) of four 0/1 items of six rows (scores 3 1 4 1 3 3, stored in
+    ''' C6): item 1's correlation with the rest 0.857493, item 3's 0.408248 with standard deviation
+    ''' 0.547723; in two score groups (the rows scoring 1 and 3, then the one scoring 4) item 1 is
+    ''' answered 1 by 60% of the first.
+    ''' </summary>
+    <Fact>
+    Public Sub ItemResponseAnalysis()
+        Dim rows()() As String = {({"1", "1", "0", "1"}), ({"0", "1", "0", "0"}), ({"1", "1", "1", "1"}), ({"0", "0", "0", "1"}), ({"1", "0", "1", "1"}), ({"1", "1", "1", "0"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_050_IRA1b, 50,
+            Sub(p)
+                p.Textbox1(1).Text = "1 2 3 4"
+                p.Textbox1(2).Text = ""
+                p.Textbox1(3).Text = ""
+                p.Textbox1(4).Text = ""
+                p.Combobox1(5).Text = "2"
+                p.Textbox1(19).Text = "6"
+            End Sub)
+        ReportRun.AssertShows(report, 0.857493, 0.0000005)
+        ReportRun.AssertShows(report, 0.408248, 0.0000005)
+        ReportRun.AssertShows(report, 0.547723, 0.0000005)
+        ReportRun.AssertShows(report, 60, 0.0000005)
+        Assert.Equal("4", AppContext.ActiveDocument.Grid.DataSheet.GetText(2, 5))
+    End Sub
+
 End Class
