@@ -24,11 +24,11 @@ Friend NotInheritable Class HotellingReport
         Try
             ValueTools.LoadLabels(procedureId, Labels)
             CellWriter.ReadVariables(CStr(cells(1).Values(0)), 0, 0, count, response)
-            If count < 1 Then Throw New ArgumentException()
+            If count < 1 Then MsgBox(StringTable.GetString(1119044)) : Return
             CellWriter.ReadVariables(CStr(cells(11).Values(0)), 0, 0, count, subject)
-            If count < 1 Then Throw New ArgumentException()
+            If count < 1 Then MsgBox(StringTable.GetString(1119044)) : Return
             CellWriter.ReadVariables(CStr(cells(14).Values(0)), 0, 0, count, within)
-            If count < 1 Then Throw New ArgumentException()
+            If count < 1 Then MsgBox(StringTable.GetString(1119044)) : Return
             CellWriter.ReadVariables(CStr(cells(2).Values(0)), 0, 0, count, between)
             Dim keys As New List(Of DataTypes.ValueType) From {subject(1).Var, within(1).Var}
             If count > 0 Then keys.Add(between(1).Var)
@@ -67,12 +67,10 @@ Friend NotInheritable Class HotellingReport
             Dim subjects = measures.Keys.Where(Function(s) withinLevels.All(Function(l) measures(s).ContainsKey(l))).ToList()
             Dim groups As List(Of String) = subjects.Select(Function(s) groupOf(s)).Distinct().ToList()
             Dim b As Integer = withinLevels.Count, a As Integer = groups.Count, n As Integer = subjects.Count
-            If b < 2 Or n - a < b - 1 Or a < 1 Then Throw New ArgumentException()
+            If b < 2 Or n - a < b - 1 Or a < 1 Then MsgBox(StringTable.GetString(1119044)) : Return
             WriteAnalysis(subjects.Select(Function(s) withinLevels.Select(Function(l) measures(s)(l)).ToArray()).ToList(),
                 subjects.Select(Function(s) groups.IndexOf(groupOf(s))).ToList(), groups, withinLevels,
                 ProcedureSteps.VariableName(response(1).Var.VarNo), ProcedureSteps.VariableName(within(1).Var.VarNo), If(a > 1, ProcedureSteps.VariableName(between(1).Var.VarNo), ""), panel)
-        Catch ex As ArgumentException
-            MsgBox(StringTable.GetString(1119044))
         Catch
             Cursor.Current = Cursors.Default
             StringSplitter.ShowFatalError()
