@@ -551,13 +551,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedures 427, 429, 430: the class is here, its entry is not.</summary>
-    Partial Class BoxPlotDataBuilder
-        Friend Sub BuildModel(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (BoxPlotDataBuilder) is not in this build")
-        End Sub
-    End Class
-
     ' The mixed models' classes stay out of the build (StaysOut, see README): their model setup,
     ' covariance parsing, search and report sections are not in the first commit.
 

@@ -250,4 +250,23 @@ Public Class AnovaMultivariateTests
         Assert.Equal("4", AppContext.ActiveDocument.Grid.DataSheet.GetText(2, 5))
     End Sub
 
+    ''' <summary>
+    ''' General linear model of one fixed factor (427): y of three groups of four (means 5.05, 7.5,
+    ''' 6.075): the factor's sum of squares 12.111667 on 2 df against the residual 32.9775 on 9 df
+    ''' (mean square 3.664167), F 1.652718.
+    ''' </summary>
+    <Fact>
+    Public Sub GeneralLinearModelOfOneFactor()
+        Dim rows()() As String = {({"a", "3.0"}), ({"a", "4.1"}), ({"a", "5.9"}), ({"a", "7.2"}), ({"b", "5.2"}), ({"b", "6.8"}), ({"b", "8.1"}), ({"b", "9.9"}), ({"c", "4.0"}), ({"c", "5.1"}), ({"c", "7.0"}), ({"c", "8.2"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_427_GLMFF, 427,
+            Sub(p)
+                p.Textbox1(204).Text = "2"
+                p.Textbox1(247).Text = "1"
+            End Sub)
+        ReportRun.AssertShows(report, 12.111667, 0.0000005)
+        ReportRun.AssertShows(report, 32.9775, 0.0000005)
+        ReportRun.AssertShows(report, 3.664167, 0.0000005)
+        ReportRun.AssertShows(report, 1.652718, 0.0000005)
+    End Sub
+
 End Class
