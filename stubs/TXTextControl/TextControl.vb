@@ -518,24 +518,21 @@ Namespace TXTextControl
 #Region "Printing"
 
         Public Sub Print(documentName As String)
-            Using doc As PrintDocument = CreatePrintDocument(documentName), dlg As New PrintDialog With {.Document = doc, .UseEXDialog = True}
-                If dlg.ShowDialog(Me) = DialogResult.OK Then doc.Print()
-            End Using
+            PrintOnPaper(documentName)
         End Sub
 
         Public Sub PrintPreview(documentName As String)
-            Using doc As PrintDocument = CreatePrintDocument(documentName), dlg As New PrintPreviewDialog With {.Document = doc}
-                dlg.ShowDialog(Me)
-            End Using
+            PaperDocument.ShowPages(Me, documentName, PrintOnPaper(documentName))
         End Sub
 
-        Private Function CreatePrintDocument(documentName As String) As PrintDocument
-            Dim doc As New PrintDocument With {.DocumentName = documentName}
-            doc.DefaultPageSettings.PaperSize = New PaperSize("Custom", _pageSize.Width, _pageSize.Height)
-            doc.DefaultPageSettings.Landscape = _landscape
-            AddHandler doc.BeginPrint, Sub(sender, e) _printedPage = 0
-            AddHandler doc.PrintPage, AddressOf PrintPage
-            Return doc
+        ''' <summary>Prints the pages on the stand-in printer (Printer.vb), which gives them back as pictures.</summary>
+        Private Function PrintOnPaper(documentName As String) As List(Of Bitmap)
+            Dim paper As Size = PageTwips()
+            Using doc As New PaperDocument(documentName, New Size(CInt(paper.Width / 14.4), CInt(paper.Height / 14.4)))
+                AddHandler doc.BeginPrint, Sub(sender, e) _printedPage = 0
+                AddHandler doc.PrintPage, AddressOf PrintPage
+                Return doc.PrintPictures()
+            End Using
         End Function
 
         Private Sub PrintPage(sender As Object, e As PrintPageEventArgs)
@@ -543,8 +540,8 @@ Namespace TXTextControl
             Dim lay As LayoutResult = EnsureLayout()
             Dim g As Graphics = e.Graphics
             Dim top As Integer = (_printedPage - 1) * lay.Stride
-            g.PageUnit = GraphicsUnit.Inch
-            g.ScaleTransform(1 / 1440.0F, 1 / 1440.0F)
+            g.PageUnit = GraphicsUnit.Pixel
+            g.ScaleTransform(g.DpiX / 1440.0F, g.DpiY / 1440.0F)
             g.TranslateTransform(-e.PageSettings.HardMarginX * 14.4F, -e.PageSettings.HardMarginY * 14.4F - top)
             DrawHeader(g, lay, _printedPage)
             DrawContent(g, lay, top, top + lay.PageHeight, False)
