@@ -4,27 +4,6 @@
 ' throws NotImplementedException naming its procedure until the class is written.
 Namespace Reporting
 
-    ''' <summary>Procedure 1.</summary>
-    Friend NotInheritable Class FactorialAnovaReport
-        Friend Sub RenderChart(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (FactorialAnovaReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 3.</summary>
-    Friend NotInheritable Class AlignmentTable
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (AlignmentTable) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 4.</summary>
-    Friend NotInheritable Class ReportBuilder4
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder4) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 6.</summary>
     Friend NotInheritable Class DendrogramBuilder
         Friend Sub BuildClusterPlot(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -180,27 +159,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 47.</summary>
-    Friend NotInheritable Class ReportBuilder30
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder30) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedures 48, 53.</summary>
-    Friend NotInheritable Class ReportBuilder10
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder10) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 50.</summary>
-    Friend NotInheritable Class FitEngine
-        Friend Sub RunFit(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (FitEngine) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 54.</summary>
     Friend NotInheritable Class PlotReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -278,31 +236,10 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 108.</summary>
-    Friend NotInheritable Class HotellingReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (HotellingReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 136.</summary>
     Friend NotInheritable Class SalesComparisonCalculator
         Friend Sub GenerateReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (SalesComparisonCalculator) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 154.</summary>
-    Friend NotInheritable Class ReportBuilder18
-        Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder18) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 155.</summary>
-    Friend NotInheritable Class T2Reporter
-        Friend Sub Build(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (T2Reporter) is not in this build")
         End Sub
     End Class
 
@@ -411,13 +348,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 46: the class is here, its entry is not.</summary>
-    Partial Class GridBuilder
-        Friend Sub BuildGrid(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (GridBuilder) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 86: the class is here, its entry is not.</summary>
     Partial Class SampleBuffer
         Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -443,13 +373,6 @@ Namespace Reporting
     Partial Class FrameAnalysis
         Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (FrameAnalysis) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedures 427, 429, 430: the class is here, its entry is not.</summary>
-    Partial Class BoxPlotDataBuilder
-        Friend Sub BuildModel(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (BoxPlotDataBuilder) is not in this build")
         End Sub
     End Class
 
