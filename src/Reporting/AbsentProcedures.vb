@@ -488,13 +488,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedures 340, 341, 342, 343, 344, 345, 346, 347, 348.</summary>
-    Friend NotInheritable Class PrecisionReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (PrecisionReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 375.</summary>
     Friend NotInheritable Class PowerCalculator
         Friend Sub Calculate(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

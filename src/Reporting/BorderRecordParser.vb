@@ -6,23 +6,23 @@ Namespace Reporting
         Public Sub Parse(ByRef recordType As Integer, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
             Select Case recordType
                 Case 340
-                    Throw New NotImplementedException("layout 340 (BorderRecordParser) is not in this build")
+                    PlotLayouts.ProbabilityPlotPanel(text, count, lines, calculator)
                 Case 341
-                    Throw New NotImplementedException("layout 341 (BorderRecordParser) is not in this build")
+                    PlotLayouts.ProbabilityPlotPanel(text, count, lines, calculator)
                 Case 342
-                    Throw New NotImplementedException("layout 342 (BorderRecordParser) is not in this build")
+                    PlotLayouts.ProbabilityPlotPanel(text, count, lines, calculator)
                 Case 343
-                    Throw New NotImplementedException("layout 343 (BorderRecordParser) is not in this build")
+                    PlotLayouts.ProbabilityPlotPanel(text, count, lines, calculator)
                 Case 344
-                    Throw New NotImplementedException("layout 344 (BorderRecordParser) is not in this build")
+                    PlotLayouts.ProbabilityPlotPanel(text, count, lines, calculator)
                 Case 345
-                    Throw New NotImplementedException("layout 345 (BorderRecordParser) is not in this build")
+                    PlotLayouts.ProbabilityPlotPanel(text, count, lines, calculator)
                 Case 346
-                    Throw New NotImplementedException("layout 346 (BorderRecordParser) is not in this build")
+                    PlotLayouts.ProbabilityPlotPanel(text, count, lines, calculator)
                 Case 347
-                    Throw New NotImplementedException("layout 347 (BorderRecordParser) is not in this build")
+                    PlotLayouts.ProbabilityPlotPanel(text, count, lines, calculator)
                 Case 348
-                    Throw New NotImplementedException("layout 348 (BorderRecordParser) is not in this build")
+                    PlotLayouts.ProbabilityPlotPanel(text, count, lines, calculator)
             End Select
         End Sub
     End Module

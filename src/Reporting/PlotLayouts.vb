@@ -69,5 +69,20 @@ Module PlotLayouts
         End With
     End Sub
 
+    ''' <summary>
+    ''' The panel of a probability plot (PrecisionReport): the variables (1) and the plot's button
+    ''' (2) with its check box (3).
+    ''' </summary>
+    Sub ProbabilityPlotPanel(ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
+        text = "Variables"
+        count = 3
+        ReDim lines(count)
+        With calculator
+            .Push(130, 110)
+            lines(1) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400)
+            lines(2) = .ProbabilityPlotCommand(_ProbPlotSubType.FromProcedure, 3, lines)
+        End With
+    End Sub
+
 End Module
 End Namespace

@@ -7,7 +7,7 @@ Imports Reporting
 Public Class PlotJobTests
 
     ''' <summary>Opens procedure id from its navigator item, types the fields (cell, text, ...) and runs it.</summary>
-    Private Shared Function Run(ByVal id As Integer, ByVal item As String, ByVal rows()() As String, ParamArray fields() As Object) As String
+    Friend Shared Function Run(ByVal id As Integer, ByVal item As String, ByVal rows()() As String, ParamArray fields() As Object) As String
         Return MultivariateTests.RunFromNavigator(rows, Function(n) CType(n.GetType().GetProperty(item, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).GetValue(n), ToolStripMenuItem), id,
             Sub(p)
                 For k As Integer = 0 To fields.Length - 1 Step 2
@@ -17,12 +17,12 @@ Public Class PlotJobTests
     End Function
 
     ''' <summary>A line of the report's table: its cells as the report separates them.</summary>
-    Private Shared Function Line(ParamArray cells() As Object) As String
+    Friend Shared Function Line(ParamArray cells() As Object) As String
         Return String.Join(StringTable.GetString(327389), cells)
     End Function
 
     ''' <summary>The name the program gives the variable of column k (other tests name some columns).</summary>
-    Private Shared Function Name(ByVal k As Integer) As String
+    Friend Shared Function Name(ByVal k As Integer) As String
         Return CellWriter.ComputeLimit(0, 0, 0, k)
     End Function
 
