@@ -60,24 +60,10 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 11.</summary>
-    Friend NotInheritable Class PowerReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (PowerReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 18.</summary>
     Friend NotInheritable Class SignTestReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (SignTestReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 19.</summary>
-    Friend NotInheritable Class RankSumReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (RankSumReport) is not in this build")
         End Sub
     End Class
 
@@ -229,20 +215,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 91.</summary>
-    Friend NotInheritable Class EquivalenceReport2
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (EquivalenceReport2) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 92.</summary>
-    Friend NotInheritable Class SurfacePlotDataLoader
-        Friend Sub LoadPlotData(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (SurfacePlotDataLoader) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 93.</summary>
     Friend NotInheritable Class ToleranceReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -296,13 +268,6 @@ Namespace Reporting
     Friend NotInheritable Class LowerLimitReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (LowerLimitReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 107.</summary>
-    Friend NotInheritable Class VarianceReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (VarianceReport) is not in this build")
         End Sub
     End Class
 
@@ -478,13 +443,6 @@ Namespace Reporting
     Friend NotInheritable Class ReportGenerator
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (ReportGenerator) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedures 309, 310, 314, 315.</summary>
-    Friend NotInheritable Class BoxPlotLabelledExporter
-        Friend Sub BuildChart(ByVal formType As FENBEFEN.Enums._FormType, ByVal formOption As ReportWriter4.FormOption, ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (BoxPlotLabelledExporter) is not in this build")
         End Sub
     End Class
 

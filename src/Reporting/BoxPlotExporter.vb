@@ -19,11 +19,14 @@ Friend NotInheritable Class BoxPlotExporter
 
     Friend Sub BuildBoxPlot(ByVal formType As _FormType, ByVal formOption As ReportWriter4.FormOption, ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
         Dim settings() As ReportTypes.CellRecord = cells, owner As FENBEFEN.PanelFrm = panel
-        PlotTableReport.Run(Sub() Chart(formType = _FormType.ANOVA_Summarized, formOption = ReportWriter4.FormOption.Two, settings, owner))
+        PlotTableReport.Run(Sub() Chart(formType = _FormType.ANOVA_Summarized, formOption = ReportWriter4.FormOption.Two, False, settings, owner))
     End Sub
 
-    ''' <summary>The table and the chart of variables 1 to count (see the class).</summary>
-    Private Sub Chart(ByVal summarized As Boolean, ByVal lines As Boolean, ByVal cells() As ReportTypes.CellRecord, ByVal panel As FENBEFEN.PanelFrm)
+    ''' <summary>
+    ''' The table and the chart of variables 1 to count (see the class); a 3D chart (threeD) draws
+    ''' the series one behind another (Plot3D.DrawBars).
+    ''' </summary>
+    Friend Sub Chart(ByVal summarized As Boolean, ByVal lines As Boolean, ByVal threeD As Boolean, ByVal cells() As ReportTypes.CellRecord, ByVal panel As FENBEFEN.PanelFrm)
         Dim variables() As Factors.FactorType = PlotTableReport.Variables(cells(VariablesCell).Values(0), 997236)
         If variables Is Nothing Then Exit Sub
         Dim count As Integer = variables.Length - 1
@@ -89,9 +92,14 @@ Friend NotInheritable Class BoxPlotExporter
         Dim fileNames() As String = Nothing
         Dim settings As String = CStr(cells(PlotCell).Values(0))
         PlotWriter2.AddMetaFile(sp, plotCount, fileNames, "BarChart")
-        PlotWriter2.EditSettings(AppContext.ActiveDocument.BarChartFrm, AppContext.ActiveDocument.BarChartFrm.ChartSetup, sp, Nothing, settings)
+        If threeD Then
+            PlotWriter2.EditSettings(AppContext.ActiveDocument.BarChart3DFrm, AppContext.ActiveDocument.BarChart3DFrm.Chart3DSetup, sp, Nothing, settings)
+            Plot3D.DrawBars(sp, categories.Count - 1, values, lines)
+        Else
+            PlotWriter2.EditSettings(AppContext.ActiveDocument.BarChartFrm, AppContext.ActiveDocument.BarChartFrm.ChartSetup, sp, Nothing, settings)
+            DrawChart(sp, categories.Count - 1, values, If(lines, 1, sp.NumGroups + 1))
+        End If
         cells(PlotCell).Values(0) = settings
-        DrawChart(sp, categories.Count - 1, values, If(lines, 1, sp.NumGroups + 1))
         report.WritePictures(sp.Labels.T, plotCount, fileNames)
         report.Finish(panel)
     End Sub

@@ -17,30 +17,10 @@ Friend NotInheritable Class ContourPlotter
     End Sub
 
     Private Sub Plot(ByVal cells() As ReportTypes.CellRecord, ByVal panel As FENBEFEN.PanelFrm)
-        Dim variables(3) As Factors.FactorType
-        For axis As Integer = 1 To 3
-            If PlotTableReport.Variables(cells(XCell + axis - 1).Values(0), If(axis = 1, 997382, 997236)) Is Nothing Then Exit Sub
-            variables(axis) = PlotGroups.Column(cells(XCell + axis - 1).Values(0))
-        Next
-        Dim values(3) As List(Of Double)
-        For axis As Integer = 1 To 3
-            values(axis) = New List(Of Double) From {0}
-        Next
-        For row As Integer = 1 To CellWriter.GetCount()
-            If Not FilterEngine.IsRowAllowed(row) Then Continue For
-            Dim x As Double? = PlotGroups.ValueAt(variables(1), row), y As Double? = PlotGroups.ValueAt(variables(2), row), z As Double? = PlotGroups.ValueAt(variables(3), row)
-            If x Is Nothing OrElse y Is Nothing OrElse z Is Nothing Then Continue For
-            values(1).Add(x.Value) : values(2).Add(y.Value) : values(3).Add(z.Value)
-        Next
         Dim labels As ScatterPlots.LabelSubstitutesType
-        labels.X = ColumnWriter.FormatFactor(variables(1), 0, 0)
-        labels.Y = ColumnWriter.FormatFactor(variables(2), 0, 0)
-        labels.Z = ColumnWriter.FormatFactor(variables(3), 0, 0)
-        labels.T = labels.Z
-        Dim table As New List(Of Object())
-        For axis As Integer = 1 To 3
-            If values(axis).Count > 1 Then table.Add({ColumnWriter.FormatFactor(variables(axis), 0, 0), values(axis).Count - 1, values(axis).Skip(1).Min(), values(axis).Skip(1).Max()})
-        Next
+        Dim table As List(Of Object()) = Nothing
+        Dim values() As List(Of Double) = ReadPoints(cells, XCell, labels, table)
+        If values Is Nothing Then Exit Sub
         Dim report As New PlotTableReport()
         report.WriteTable(labels.T, "", {"", "N", "Minimum", "Maximum"}, table)
         Dim plotCount As Integer = 0
@@ -49,6 +29,39 @@ Friend NotInheritable Class ContourPlotter
         report.WritePictures(labels.T, plotCount, fileNames)
         report.Finish(panel)
     End Sub
+
+    ''' <summary>
+    ''' The X, Y and Z variables of cells firstCell to firstCell + 2 (Nothing, after the program's
+    ''' message, where one names none): values(1), (2) and (3) hold the X, Y and Z of each row the
+    ''' filter allows and that misses none of them, values(0) the row, from index 1; labels
+    ''' their names (the title Z's), table their counts and ranges.
+    ''' </summary>
+    Friend Shared Function ReadPoints(ByVal cells() As ReportTypes.CellRecord, ByVal firstCell As Integer, ByRef labels As ScatterPlots.LabelSubstitutesType, ByRef table As List(Of Object())) As List(Of Double)()
+        Dim variables(3) As Factors.FactorType
+        For axis As Integer = 1 To 3
+            If PlotTableReport.Variables(cells(firstCell + axis - 1).Values(0), If(axis = 1, 997382, 997236)) Is Nothing Then Return Nothing
+            variables(axis) = PlotGroups.Column(cells(firstCell + axis - 1).Values(0))
+        Next
+        Dim values(3) As List(Of Double)
+        For axis As Integer = 0 To 3
+            values(axis) = New List(Of Double) From {0}
+        Next
+        For row As Integer = 1 To CellWriter.GetCount()
+            If Not FilterEngine.IsRowAllowed(row) Then Continue For
+            Dim x As Double? = PlotGroups.ValueAt(variables(1), row), y As Double? = PlotGroups.ValueAt(variables(2), row), z As Double? = PlotGroups.ValueAt(variables(3), row)
+            If x Is Nothing OrElse y Is Nothing OrElse z Is Nothing Then Continue For
+            values(0).Add(row) : values(1).Add(x.Value) : values(2).Add(y.Value) : values(3).Add(z.Value)
+        Next
+        labels.X = ColumnWriter.FormatFactor(variables(1), 0, 0)
+        labels.Y = ColumnWriter.FormatFactor(variables(2), 0, 0)
+        labels.Z = ColumnWriter.FormatFactor(variables(3), 0, 0)
+        labels.T = labels.Z
+        table = New List(Of Object())
+        For axis As Integer = 1 To 3
+            If values(axis).Count > 1 Then table.Add({ColumnWriter.FormatFactor(variables(axis), 0, 0), values(axis).Count - 1, values(axis).Skip(1).Min(), values(axis).Skip(1).Max()})
+        Next
+        Return values
+    End Function
 
 End Class
 End Namespace

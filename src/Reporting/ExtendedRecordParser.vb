@@ -6,7 +6,17 @@ Namespace Reporting
         Public Sub Parse(ByRef recordType As Integer, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
             Select Case recordType
                 Case 11
-                    Throw New NotImplementedException("layout 11 (ExtendedRecordParser) is not in this build")
+                    text = "Functions"
+                    count = 8
+                    ReDim lines(count)
+                    calculator.Push(130, 110)
+                    lines(1) = calculator.BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Function 1 of X", "", 0, 1, 400)
+                    lines(2) = calculator.BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Function 2 of X", "", 0, 1, 400)
+                    lines(3) = calculator.BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Function 3 of X", "", 0, 1, 400)
+                    lines(4) = calculator.BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Lowest X", "0", 0, 1, 100)
+                    lines(5) = calculator.BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Highest X", "10", 0, 1, 100)
+                    lines(6) = calculator.BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Points", "11", 0, 1, 100)
+                    lines(7) = calculator.ScatterPlotCommand(FENBEFEN.Enums._PlotSubType.ManyGroupsConnected, 8, lines)
                 Case 12
                     Throw New NotImplementedException("layout 12 (ExtendedRecordParser) is not in this build")
                 Case 13
@@ -36,7 +46,14 @@ Namespace Reporting
                 Case 18
                     Throw New NotImplementedException("layout 18 (ExtendedRecordParser) is not in this build")
                 Case 19
-                    Throw New NotImplementedException("layout 19 (ExtendedRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 5
+                    ReDim lines(count)
+                    calculator.Push(130, 110)
+                    lines(1) = calculator.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Y variables", "", 0, 3, 400)
+                    lines(2) = calculator.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "X variables (blank: the Y variables)", "", 0, 3, 400)
+                    lines(3) = calculator.BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Degree (1 line, 2 quadratic, 3 cubic)", "1", 0, 1, 60)
+                    lines(4) = calculator.ScatterPlotCommand(FENBEFEN.Enums._PlotSubType.CurveFitManyGroups, 5, lines)
                 Case 20
                     Throw New NotImplementedException("layout 20 (ExtendedRecordParser) is not in this build")
             End Select

@@ -86,7 +86,7 @@ Namespace Reporting
                         lines(49) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Predict at X values", "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                     End With
                 Case 309
-                    Throw New NotImplementedException("layout 309 (MetaRecordParser) is not in this build")
+                    PlotLayouts.BarChartPanel(FENBEFEN.Enums._ButtonType.Button3DBarChart1_56, ReportWriter4.FormOption.One, "Group variable", text, count, lines, calculator)
             End Select
         End Sub
     End Module

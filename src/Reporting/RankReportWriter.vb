@@ -28,22 +28,8 @@ Friend NotInheritable Class RankReportWriter
         Dim report As New PlotTableReport()
         For v As Integer = 1 To yVariables.Length - 1
             Dim yName As String = ColumnWriter.FormatFactor(yVariables(v), 0, 0)
-            Dim points As New List(Of ScatterPlots.PlotArrayType) From {Nothing}
-            For row As Integer = 1 To CellWriter.GetCount()
-                If Not FilterEngine.IsRowAllowed(row) Then Continue For
-                Dim x As Double? = PlotGroups.ValueAt(xVariable, row), y As Double? = PlotGroups.ValueAt(yVariables(v), row)
-                Dim group As Integer = If(groups.Given, groups.GroupOf(row), 1)
-                If x Is Nothing OrElse y Is Nothing OrElse group = 0 Then Continue For
-                points.Add(New ScatterPlots.PlotArrayType With {.X = x.Value, .Y = y.Value, .Group = group, .Row = row, .F = 1, .W = 1})
-            Next
             Dim sp As ScatterPlots.SpInParmsType = Nothing
-            sp.Labels.T = yName
-            sp.Labels.X = xName
-            sp.Labels.Y = yName
-            sp.Labels.G = groups.Title
-            sp.NumGroups = If(groups.Given, groups.Count, 1)
-            sp.GroupName = If(groups.Given, groups.Names(), {"", ""})
-            sp.NumRows = points.Count - 1
+            Dim points As List(Of ScatterPlots.PlotArrayType) = ReadPoints(yVariables(v), xVariable, groups, sp)
             sp.EditInteractive = CInt(cells(PlotCell + 1).Values(0))
             report.WriteTable(yName, xName, {"", "N", "X minimum", "X maximum", "Y minimum", "Y maximum"}, RangeRows(sp, points))
             Dim plotCount As Integer = 0
@@ -54,6 +40,30 @@ Friend NotInheritable Class RankReportWriter
         cells(PlotCell).Values(0) = settings
         report.Finish(panel)
     End Sub
+
+    ''' <summary>
+    ''' The points (from index 1) of the rows the filter allows where the X and Y variables hold a
+    ''' number and the group variable (where given) a group, and the scatter plot's settings of
+    ''' them in sp: the title and labels, the groups and the number of rows.
+    ''' </summary>
+    Friend Shared Function ReadPoints(ByVal yVariable As Factors.FactorType, ByVal xVariable As Factors.FactorType, ByVal groups As PlotGroups, ByRef sp As ScatterPlots.SpInParmsType) As List(Of ScatterPlots.PlotArrayType)
+        Dim points As New List(Of ScatterPlots.PlotArrayType) From {Nothing}
+        For row As Integer = 1 To CellWriter.GetCount()
+            If Not FilterEngine.IsRowAllowed(row) Then Continue For
+            Dim x As Double? = PlotGroups.ValueAt(xVariable, row), y As Double? = PlotGroups.ValueAt(yVariable, row)
+            Dim group As Integer = If(groups.Given, groups.GroupOf(row), 1)
+            If x Is Nothing OrElse y Is Nothing OrElse group = 0 Then Continue For
+            points.Add(New ScatterPlots.PlotArrayType With {.X = x.Value, .Y = y.Value, .Group = group, .Row = row, .F = 1, .W = 1})
+        Next
+        sp.Labels.T = ColumnWriter.FormatFactor(yVariable, 0, 0)
+        sp.Labels.X = ColumnWriter.FormatFactor(xVariable, 0, 0)
+        sp.Labels.Y = sp.Labels.T
+        sp.Labels.G = groups.Title
+        sp.NumGroups = If(groups.Given, groups.Count, 1)
+        sp.GroupName = If(groups.Given, groups.Names(), {"", ""})
+        sp.NumRows = points.Count - 1
+        Return points
+    End Function
 
     ''' <summary>A row a group of the points (from index 1): its name, count and X and Y ranges.</summary>
     Friend Shared Function RangeRows(ByVal sp As ScatterPlots.SpInParmsType, ByVal points As List(Of ScatterPlots.PlotArrayType)) As List(Of Object())

@@ -6,7 +6,7 @@ Namespace Reporting
         Public Sub Parse(ByRef recordType As Integer, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
             Select Case recordType
                 Case 310
-                    Throw New NotImplementedException("layout 310 (ScriptRecordParser) is not in this build")
+                    PlotLayouts.BarChartPanel(FENBEFEN.Enums._ButtonType.Button3DBarChart2_57, ReportWriter4.FormOption.One, "Row labels", text, count, lines, calculator)
                 Case 311
                     text = "Variables"
                     count = 5
@@ -48,9 +48,9 @@ Namespace Reporting
                         lines(152) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Probability decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                     End With
                 Case 314
-                    Throw New NotImplementedException("layout 314 (ScriptRecordParser) is not in this build")
+                    PlotLayouts.BarChartPanel(FENBEFEN.Enums._ButtonType.Button3DBarChart1_56, ReportWriter4.FormOption.Two, "Group variable", text, count, lines, calculator)
                 Case 315
-                    Throw New NotImplementedException("layout 315 (ScriptRecordParser) is not in this build")
+                    PlotLayouts.BarChartPanel(FENBEFEN.Enums._ButtonType.Button3DBarChart2_57, ReportWriter4.FormOption.Two, "Row labels", text, count, lines, calculator)
                 Case 316
                     text = "Variables"
                     count = 154
