@@ -201,13 +201,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 83.</summary>
-    Friend NotInheritable Class ScatterPlotReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ScatterPlotReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 84.</summary>
     Friend NotInheritable Class ReportBuilder3
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -236,20 +229,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 100.</summary>
-    Friend NotInheritable Class WeibullReport
-        Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (WeibullReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 101.</summary>
-    Friend NotInheritable Class WeibullReportBuilder2
-        Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (WeibullReportBuilder2) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 104.</summary>
     Friend NotInheritable Class ReportBuilder29
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -264,13 +243,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 106.</summary>
-    Friend NotInheritable Class LowerLimitReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (LowerLimitReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 108.</summary>
     Friend NotInheritable Class HotellingReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -282,27 +254,6 @@ Namespace Reporting
     Friend NotInheritable Class SalesComparisonCalculator
         Friend Sub GenerateReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (SalesComparisonCalculator) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 147.</summary>
-    Friend NotInheritable Class ReportBuilder
-        Friend Sub GenerateReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 150.</summary>
-    Friend NotInheritable Class SurvivalReportBuilder
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (SurvivalReportBuilder) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 151.</summary>
-    Friend NotInheritable Class ReportWriter2
-        Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportWriter2) is not in this build")
         End Sub
     End Class
 
@@ -327,13 +278,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 181.</summary>
-    Friend NotInheritable Class PlotDataBuilder2
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (PlotDataBuilder2) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 182.</summary>
     Friend NotInheritable Class CrossOverReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -345,20 +289,6 @@ Namespace Reporting
     Friend NotInheritable Class BudgetAllocationReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (BudgetAllocationReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 186.</summary>
-    Friend NotInheritable Class ReportBuilder2
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder2) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 187.</summary>
-    Friend NotInheritable Class XbarReportWriter
-        Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (XbarReportWriter) is not in this build")
         End Sub
     End Class
 
@@ -380,20 +310,6 @@ Namespace Reporting
     Friend NotInheritable Class OrdinalRegressionReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (OrdinalRegressionReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 262.</summary>
-    Friend NotInheritable Class SurvivalTableBuilder
-        Friend Sub LoadSurvivalReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (SurvivalTableBuilder) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 263.</summary>
-    Friend NotInheritable Class SurvivalReportWriter
-        Friend Sub WriteReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (SurvivalReportWriter) is not in this build")
         End Sub
     End Class
 
@@ -446,20 +362,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 375.</summary>
-    Friend NotInheritable Class PowerCalculator
-        Friend Sub Calculate(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (PowerCalculator) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 376.</summary>
-    Friend NotInheritable Class InflatedPoissonReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (InflatedPoissonReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 46: the class is here, its entry is not.</summary>
     Partial Class GridBuilder
         Friend Sub BuildGrid(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -471,13 +373,6 @@ Namespace Reporting
     Partial Class SampleBuffer
         Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (SampleBuffer) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 180: the class is here, its entry is not.</summary>
-    Partial Class PlotBuilder
-        Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (PlotBuilder) is not in this build")
         End Sub
     End Class
 
