@@ -39,24 +39,10 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 11.</summary>
-    Friend NotInheritable Class PowerReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (PowerReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 18.</summary>
     Friend NotInheritable Class SignTestReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (SignTestReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 19.</summary>
-    Friend NotInheritable Class RankSumReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (RankSumReport) is not in this build")
         End Sub
     End Class
 
@@ -180,20 +166,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 91.</summary>
-    Friend NotInheritable Class EquivalenceReport2
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (EquivalenceReport2) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 92.</summary>
-    Friend NotInheritable Class SurfacePlotDataLoader
-        Friend Sub LoadPlotData(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (SurfacePlotDataLoader) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 93.</summary>
     Friend NotInheritable Class ToleranceReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -226,13 +198,6 @@ Namespace Reporting
     Friend NotInheritable Class ReportBuilder7
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder7) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 107.</summary>
-    Friend NotInheritable Class VarianceReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (VarianceReport) is not in this build")
         End Sub
     End Class
 
@@ -331,20 +296,6 @@ Namespace Reporting
     Friend NotInheritable Class ReportGenerator
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (ReportGenerator) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedures 309, 310, 314, 315.</summary>
-    Friend NotInheritable Class BoxPlotLabelledExporter
-        Friend Sub BuildChart(ByVal formType As FENBEFEN.Enums._FormType, ByVal formOption As ReportWriter4.FormOption, ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (BoxPlotLabelledExporter) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedures 340, 341, 342, 343, 344, 345, 346, 347, 348.</summary>
-    Friend NotInheritable Class PrecisionReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (PrecisionReport) is not in this build")
         End Sub
     End Class
 
