@@ -67,13 +67,6 @@ Namespace FENBEFEN
         End Sub
     End Class
 
-    ''' <summary>Procedure 398: the class is here, its entry is not.</summary>
-    Partial Class CircularCorr
-        Friend Sub GenerateRoseReport(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (CircularCorr) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 401: the class is here, its entry is not.</summary>
     Partial Class TwoMeansGSa
         Friend Sub BuildDesignAndReport(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)

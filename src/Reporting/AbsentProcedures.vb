@@ -530,13 +530,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 261: the class is here, its entry is not.</summary>
-    Partial Class GroupTableBuilder
-        Friend Sub BuildRosePlot(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (GroupTableBuilder) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 297: the class is here, its entry is not.</summary>
     Partial Class SectionModel
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

@@ -84,7 +84,7 @@ Namespace Reporting
                         lines(108) = .ScatterPlotCommand(FENBEFEN.Enums._PlotSubType.ResidvsX, 109, lines)
                     End With
                 Case 398
-                    Throw New NotImplementedException("layout 398 (GroupEndRecordParser) is not in this build")
+                    PlotLayouts.CircularPanel({10, 22}, text, count, lines, calculator)
                 Case 399
                     text = "Variables"
                     count = 63

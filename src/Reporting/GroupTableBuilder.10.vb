@@ -45,7 +45,7 @@ Partial Friend NotInheritable Class GroupTableBuilder
             _rowValues(6) = ValueFormatter.FormatValue(GroupRows(_groupIndex).BL, _numberFormat)
             _rowValues(7) = ValueFormatter.FormatValue(GroupRows(_groupIndex).MX, _numberFormat)
             _rowValues(8) = ValueFormatter.FormatValue(GroupRows(_groupIndex).TB0, _numberFormat)
-            ' The angles are held in degrees and shown in the unit given by DataType.
+            ' The angles are held in radians and shown in the unit given by DataType.
             _rowValues(9) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, GroupRows(_groupIndex).StartAngle, _options.DataType), _numberFormat)
             _rowValues(10) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, GroupRows(_groupIndex).EndAngle, _options.DataType), _numberFormat)
             ReportPrinter.WriteRow(_rowValues(1), _columnSpacing, _rowValues(2), _columnSpacing, _rowValues(3), _columnSpacing, _rowValues(4), _columnSpacing, _rowValues(5), _columnSpacing, _

@@ -34,14 +34,17 @@ Namespace Reporting
         _rowValues = New Object(8) {}
         _rowValues(1) = _sections(_groupIndex).GroupValue(1)
         _rowValues(2) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Count, StringTable.GetString(5586))
-        ' Mean direction and circular standard deviation are angles, converted from degrees into
-        ' the unit set by DataType. The other statistics have no unit.
+        ' Mean direction and circular standard deviation are angles, converted from radians into
+        ' the unit set by DataType. The other statistics have no unit; column 4 is the mean
+        ' resultant length, headed as the mean of its column.
         _rowValues(3) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, GroupRows(_groupIndex).MeanDirection, _options.DataType), _numberFormat)
-        _rowValues(4) = ValueFormatter.FormatValue(GroupRows(_groupIndex).ResultantLength, _numberFormat)
+        _rowValues(4) = ValueFormatter.FormatValue(GroupRows(_groupIndex).RBar, _numberFormat)
         _rowValues(5) = ValueFormatter.FormatValue(GroupRows(_groupIndex).CircularVariance, _numberFormat)
         _rowValues(6) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, GroupRows(_groupIndex).CircularStdDev, _options.DataType), _numberFormat)
-        _rowValues(7) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Kappa, _numberFormat)
-        _rowValues(8) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Dispersion, _numberFormat)
+        ' Column 7 is headed as the circular dispersion column of BuildReport, column 8 as the
+        ' concentration (kappa) of BuildTable and BuildReport3.
+        _rowValues(7) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Dispersion, _numberFormat)
+        _rowValues(8) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Kappa, _numberFormat)
 
         ReportPrinter.WriteRow(_rowValues(1), _columnSpacing, _rowValues(2), _columnSpacing, _rowValues(3), _columnSpacing, _rowValues(4), _columnSpacing, _rowValues(5), _columnSpacing, _rowValues(6), _columnSpacing, _rowValues(7), _columnSpacing, _rowValues(8), _columnSpacing, _sheet)
 

@@ -43,13 +43,14 @@ Partial Friend NotInheritable Class GroupTableBuilder
             _rowValues(1) = _sections(_groupIndex).Labels(1)
             ' The count uses its own format string, not _numberFormat.
             _rowValues(2) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Count, StringTable.GetString(5586))
-            _rowValues(3) = ValueFormatter.FormatValue(GroupRows(_groupIndex).MeanResultant, _numberFormat)
-            ' The mean direction is held in degrees and converted to the unit of
-            ' _options.DataType. The other statistics are printed as stored.
-            _rowValues(4) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, GroupRows(_groupIndex).MeanDirection, _options.DataType), _numberFormat)
-            _rowValues(5) = ValueFormatter.FormatValue(GroupRows(_groupIndex).CircularVariance, _numberFormat)
-            _rowValues(6) = ValueFormatter.FormatValue(GroupRows(_groupIndex).CircularStdDev, _numberFormat)
-            _rowValues(7) = ValueFormatter.FormatValue(GroupRows(_groupIndex).AngularDeviation, _numberFormat)
+            ' The columns of the spread of each group, as their headings name them in the other
+            ' tables: circular variance, circular standard deviation (an angle, held in radians and
+            ' shown in the unit of _options.DataType), circular dispersion, skewness and kurtosis.
+            _rowValues(3) = ValueFormatter.FormatValue(GroupRows(_groupIndex).CircularVariance, _numberFormat)
+            _rowValues(4) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, GroupRows(_groupIndex).CircularStdDev, _options.DataType), _numberFormat)
+            _rowValues(5) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Dispersion, _numberFormat)
+            _rowValues(6) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Skewness, _numberFormat)
+            _rowValues(7) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Kurtosis, _numberFormat)
 
             ReportPrinter.WriteRow(_rowValues(1), _columnSpacing, _
                                    _rowValues(2), _columnSpacing, _

@@ -6,7 +6,7 @@ Namespace Reporting
         Public Sub Parse(ByRef recordType As Integer, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
             Select Case recordType
                 Case 261
-                    Throw New NotImplementedException("layout 261 (ImageRecordParser) is not in this build")
+                    PlotLayouts.CircularPanel({10, 11, 12, 13, 14, 15, 16, 17, 18, 19, 20, 21, 22}, text, count, lines, calculator)
                 Case 262
                     Throw New NotImplementedException("layout 262 (ImageRecordParser) is not in this build")
                 Case 263

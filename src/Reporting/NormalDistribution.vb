@@ -1039,14 +1039,45 @@ Module NormalDistribution
         Dim theta As Double = NormalizeAngle(x - mu + Math.PI) - Math.PI
         Dim total As Double = (theta + Math.PI) / (2 * Math.PI)
         If kappa <= 0 Then Return total
-        ' The scaled functions keep the ratio I_j / I_0 finite for large kappa.
-        Dim i0 As Double = SF.BesselIScaled(0, kappa)
-        For j As Integer = 1 To 500
-            Dim term As Double = SF.BesselIScaled(j, kappa) / i0 * Math.Sin(j * theta) / j
-            total += term / Math.PI
-            If SF.BesselIScaled(j, kappa) / i0 < 0.000000000001 Then Exit For
+        If kappa > 1000000.0 Then Return If(theta < 0, 0, If(theta > 0, 1, 0.5))
+        ' The series of I_j(kappa) / I_0(kappa) sin(j theta) / j, the sines by their recurrence.
+        Dim ratios() As Double = BesselRatios(kappa)
+        Dim twoCos As Double = 2 * Math.Cos(theta)
+        Dim sinPrevious As Double = 0, sinJ As Double = Math.Sin(theta)
+        For j As Integer = 1 To ratios.Length - 1
+            total += ratios(j) * sinJ / j / Math.PI
+            Dim sinNext As Double = twoCos * sinJ - sinPrevious
+            sinPrevious = sinJ
+            sinJ = sinNext
         Next
         Return Math.Max(0, Math.Min(1, total))
+    End Function
+
+    Private _ratioKappa As Double = -1
+    Private _ratios() As Double
+
+    ''' <summary>
+    ''' I_j(kappa) / I_0(kappa) from j = 1 while above 1E-12 (index 0 holds 1), by the backward
+    ''' recurrence I_j / I_j-1 = 1 / (2 j / kappa + I_j+1 / I_j); kept for the last kappa asked,
+    ''' as the simulation of the U^2 test asks it a hundred times a sample.
+    ''' </summary>
+    Private Function BesselRatios(ByVal kappa As Double) As Double()
+        If kappa = _ratioKappa Then Return _ratios
+        Dim n As Integer = 40 + CInt(10 * Math.Sqrt(kappa))
+        Dim steps(n + 1) As Double
+        For j As Integer = n To 1 Step -1
+            steps(j) = 1 / (2 * j / kappa + steps(j + 1))
+        Next
+        Dim ratios As New List(Of Double) From {1}
+        Dim product As Double = 1
+        For j As Integer = 1 To n
+            product *= steps(j)
+            If product < 0.000000000001 Then Exit For
+            ratios.Add(product)
+        Next
+        _ratios = ratios.ToArray()
+        _ratioKappa = kappa
+        Return _ratios
     End Function
 
     ''' <summary>

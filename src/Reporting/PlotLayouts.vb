@@ -69,5 +69,41 @@ Module PlotLayouts
         End With
     End Sub
 
+    ''' <summary>
+    ''' The panel of the circular statistics (261) and circular correlations (398), both run by
+    ''' GroupTableBuilder.BuildRosePlot: the angle variables (1), group (2) and frequency (3)
+    ''' variables, the unit (4), hypothesized direction (5) and concentration (6), confidence (7),
+    ''' decimals (8), notes (9), a check box for each table (10-22: those in tables are checked),
+    ''' the rose plot of all groups (23, check box 24) and of each group (25, check box 26), and
+    ''' editing the plots before they are drawn (27).
+    ''' </summary>
+    Sub CircularPanel(ByVal tables() As Integer, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
+        Dim captions() As String = {"Descriptive statistics", "Spread", "Trigonometric moments", "Mean direction limits", "Direction and concentration limits",
+            "Tests of uniformity", "Tests of the von Mises fit", "Tests of the direction", "Probabilities of the direction tests",
+            "Test of the concentration", "Tests comparing all groups", "Tests comparing pairs of groups", "Correlations"}
+        text = "Variables" & StringTable.GetString(233995) & "Reports"
+        count = 27
+        ReDim lines(count)
+        With calculator
+            .Push(130, 110)
+            lines(1) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Angle variables", "", 0, 3, 400)
+            lines(2) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Group variable", "", 0, 200)
+            lines(3) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Frequency variable", "", 0, 200)
+            lines(4) = .BuildSizedButton(_ButtonType.TextBox_3, "Unit (0 degrees, 1 radians, 4 hours, 5 days of the week, 6 months)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+            lines(5) = .BuildSizedButton(_ButtonType.TextBox_3, "Hypothesized direction", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+            lines(6) = .BuildSizedButton(_ButtonType.TextBox_3, "Hypothesized concentration", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+            lines(7) = .BuildSizedButton(_ButtonType.TextBox_3, "Confidence (%)", "95", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+            lines(8) = .BuildSizedButton(_ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+            lines(9) = .BuildCheckBox("Notes", 0, 0, 0, "", 0, 0)
+            lines(23) = .BuildButtonCommand(_ButtonType.ButtonRosePlot_80, 24, lines)
+            lines(25) = .BuildButtonCommand(_ButtonType.ButtonRosePlot_80, 26, lines)
+            lines(27) = .BuildCheckBox("Edit the plots before drawing", 0, 0, 0, "", 0, 0)
+            .Push(130, 110)
+            For k As Integer = 10 To 22
+                lines(k) = .BuildCheckBox(captions(k - 10), If(tables.Contains(k), 1, 0), 0, 0, "", 0, 0)
+            Next
+        End With
+    End Sub
+
 End Module
 End Namespace

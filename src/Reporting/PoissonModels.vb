@@ -350,50 +350,44 @@ Partial Friend NotInheritable Class PoissonModels
         End Function
     End Structure
 
+    ''' <summary>
+    ''' The statistics of one group of angles that RoseStatistics.ComputeRoseStatistics fills; the
+    ''' rose report's tables (GroupTableBuilder) read them under the names of their columns: the
+    ''' count, the mean direction's limits (Estimate, MeanAngle) and the concentration's
+    ''' (MeanLength), the tests of uniformity (Rayleigh, Kuiper, Watson), of the von Mises fit
+    ''' (Watson, bimodality), of the hypothesized direction (Statistic1-4, FirstTest-FourthTest)
+    ''' and of the hypothesized concentration (Test), the trigonometric moments (CL, CR, BR, BL,
+    ''' MX, TB0, StartAngle, EndAngle).
+    ''' </summary>
     <Serializable()> Public Structure GroupStatistics
         Dim Angle1 As Double
         Dim Angle2 As Double
         Dim AngularDeviation As Double
         Dim BimodalProb As Double
         Dim BimodalTest As Double
-        Dim BL As Double
-        Dim BR As Double
         Dim CircularStdDev As Double
         Dim CircularVariance As Double
-        Dim CL As Double
         Dim ConcentrationTest As TestResultType
         Dim Cos0 As Double
         Dim Cos2 As Double
         Dim CosSum As Double
         Dim Count As Double
-        Dim CR As Double
         Dim DirectionLimits As ConfidenceLimits.ConLimType
         Dim DirectionLimits2 As ConfidenceLimits.ConLimType
         Dim Dispersion As Double
-        Dim EndAngle As Double
-        Dim Estimate As ConfidenceLimits.ConLimType
-        Dim FirstTest As TestResultType
-        Dim FourthTest As TestResultType
-        Dim GroupValue As Double
         Dim Kappa As Double
-        Dim KappaCorrected As Integer
+        Dim KappaCorrected As Double
         Dim KappaLimits As ConfidenceLimits.ConLimType
         Dim KuiperProb As Double
         Dim KuiperV As Double
         Dim Kurtosis As Double
         Dim LinearTest As TestResultType
-        Dim LowerBound1 As Double
-        Dim LowerBound2 As Double
-        Dim MeanAngle As ConfidenceLimits.ConLimType
         Dim MeanCos As Double
         Dim MeanDirection As Double
         Dim MeanDirection2 As Double
-        Dim MeanLength As ConfidenceLimits.ConLimType
         Dim MeanResultant As Double
         Dim MeanSin As Double
         Dim MedianDirection As Double
-        Dim MN As Double
-        Dim MX As Double
         Dim ParagraphValues As Double
         Dim Power As Double
         Dim ProbLevel As Double
@@ -407,12 +401,10 @@ Partial Friend NotInheritable Class PoissonModels
         Dim ResultantLength As Double
         Dim ResultantLength0 As Double
         Dim ResultantLength2 As Double
-        Dim SecondTest As TestResultType
         Dim Sin0 As Double
         Dim Sin2 As Double
         Dim SinSum As Double
         Dim Skewness As Double
-        Dim StartAngle As Double
         Dim Stat1 As Double
         Dim Stat2 As Double
         Dim Stat3 As Double
@@ -420,30 +412,175 @@ Partial Friend NotInheritable Class PoissonModels
         Dim Stat5 As Double
         Dim Stat6 As Double
         Dim Stat7 As Double
-        Dim Statistic1 As ConfidenceLimits.ConLimType
-        Dim Statistic2 As ConfidenceLimits.ConLimType
-        Dim Statistic3 As ConfidenceLimits.ConLimType
-        Dim Statistic4 As ConfidenceLimits.ConLimType
         Dim Statistic5 As Double
         Dim Statistic6 As Double
-        Dim TB0 As Double
-        Dim Test As TestResultType
-        Dim Test1Prob As Double
-        Dim Test1Value As Double
-        Dim Test2Prob As Double
-        Dim Test2Value As Double
-        Dim Test3Prob As Double
-        Dim Test3Value As Double
         Dim TestStatistic As Double
-        Dim ThirdTest As TestResultType
-        Dim UpperBound1 As Double
-        Dim UpperBound2 As Double
         Dim VonMisesU2 As Double
         Dim VonMisesU2Prob As Double
         Dim WatsonTest As TestResultType
         Dim WatsonU2 As Double
         Dim WatsonU2Prob As Double
         Dim ZTest As TestResultType
+        ReadOnly Property GroupValue As Double
+            Get
+                Return Count
+            End Get
+        End Property
+        ReadOnly Property MN As Double
+            Get
+                Return Count
+            End Get
+        End Property
+        ReadOnly Property Estimate As ConfidenceLimits.ConLimType
+            Get
+                Return DirectionLimits
+            End Get
+        End Property
+        ReadOnly Property MeanAngle As ConfidenceLimits.ConLimType
+            Get
+                Return DirectionLimits
+            End Get
+        End Property
+        ReadOnly Property MeanLength As ConfidenceLimits.ConLimType
+            Get
+                Return KappaLimits
+            End Get
+        End Property
+        ReadOnly Property Test As TestResultType
+            Get
+                Return WatsonTest
+            End Get
+        End Property
+        ReadOnly Property Statistic1 As TestResultType
+            Get
+                Return ConcentrationTest
+            End Get
+        End Property
+        ReadOnly Property FirstTest As TestResultType
+            Get
+                Return ConcentrationTest
+            End Get
+        End Property
+        ReadOnly Property Statistic2 As TestResultType
+            Get
+                Return LinearTest
+            End Get
+        End Property
+        ReadOnly Property SecondTest As TestResultType
+            Get
+                Return LinearTest
+            End Get
+        End Property
+        ReadOnly Property Statistic3 As TestResultType
+            Get
+                Return ZTest
+            End Get
+        End Property
+        ReadOnly Property ThirdTest As TestResultType
+            Get
+                Return ZTest
+            End Get
+        End Property
+        ReadOnly Property Statistic4 As TestResultType
+            Get
+                Return RayleighTest
+            End Get
+        End Property
+        ReadOnly Property FourthTest As TestResultType
+            Get
+                Return RayleighTest
+            End Get
+        End Property
+        ReadOnly Property Test1Value As Double
+            Get
+                Return RayleighZ
+            End Get
+        End Property
+        ReadOnly Property Test1Prob As Double
+            Get
+                Return RayleighZProb
+            End Get
+        End Property
+        ReadOnly Property Test2Value As Double
+            Get
+                Return KuiperV
+            End Get
+        End Property
+        ReadOnly Property Test2Prob As Double
+            Get
+                Return KuiperProb
+            End Get
+        End Property
+        ReadOnly Property Test3Value As Double
+            Get
+                Return WatsonU2
+            End Get
+        End Property
+        ReadOnly Property Test3Prob As Double
+            Get
+                Return WatsonU2Prob
+            End Get
+        End Property
+        ReadOnly Property LowerBound1 As Double
+            Get
+                Return VonMisesU2
+            End Get
+        End Property
+        ReadOnly Property UpperBound1 As Double
+            Get
+                Return VonMisesU2Prob
+            End Get
+        End Property
+        ReadOnly Property LowerBound2 As Double
+            Get
+                Return BimodalTest
+            End Get
+        End Property
+        ReadOnly Property UpperBound2 As Double
+            Get
+                Return BimodalProb
+            End Get
+        End Property
+        ReadOnly Property CL As Double
+            Get
+                Return MeanCos
+            End Get
+        End Property
+        ReadOnly Property CR As Double
+            Get
+                Return MeanSin
+            End Get
+        End Property
+        ReadOnly Property BR As Double
+            Get
+                Return Cos2
+            End Get
+        End Property
+        ReadOnly Property BL As Double
+            Get
+                Return Sin2
+            End Get
+        End Property
+        ReadOnly Property MX As Double
+            Get
+                Return RBar
+            End Get
+        End Property
+        ReadOnly Property TB0 As Double
+            Get
+                Return ResultantLength2
+            End Get
+        End Property
+        ReadOnly Property StartAngle As Double
+            Get
+                Return MeanDirection
+            End Get
+        End Property
+        ReadOnly Property EndAngle As Double
+            Get
+                Return MeanDirection2
+            End Get
+        End Property
     End Structure
 
     <Serializable()> Public Structure HypoType
@@ -666,18 +803,31 @@ Partial Friend NotInheritable Class PoissonModels
         Dim MeanY As Double
         Dim ObservationRow3 As Double
         Dim Prob As Double
-        Dim Probability As Double
         Dim RValue As Double
         Dim SinX As Double
         Dim SinY As Double
-        Dim Statistic As Double
         Dim SumXX As Double
         Dim SumXXYY As Double
         Dim SumXY As Double
         Dim SumYY As Double
-        Dim Value As Double
         Dim YValue As Double
         Dim ZValue As Double
+        ' The correlation table reads the correlation, its z value and probability under these names.
+        ReadOnly Property Value As Double
+            Get
+                Return Correlation
+            End Get
+        End Property
+        ReadOnly Property Statistic As Double
+            Get
+                Return ZValue
+            End Get
+        End Property
+        ReadOnly Property Probability As Double
+            Get
+                Return Prob
+            End Get
+        End Property
     End Structure
 
     <Serializable()> Public Structure PoisSSDetType
@@ -721,7 +871,7 @@ Partial Friend NotInheritable Class PoissonModels
     End Structure
 
     <Serializable()> Public Structure RoseType : Implements ICloneable
-        Dim CAlpha As Integer
+        Dim CAlpha As Double
         Dim CAlphaStr As String
         Dim CircleRefPosition As Double
         Dim ClockWise As Integer
@@ -733,7 +883,7 @@ Partial Friend NotInheritable Class PoissonModels
         Dim FTestProb() As Double
         Dim GroupType As Integer
         Dim GroupVar As Integer
-        Dim HeadingGrp As Double
+        Dim HeadingGrp As String
         Dim HeadingVar As String
         Dim HistoRadius As Double
         Dim Kappa0 As Double

@@ -211,17 +211,18 @@ Module ProgressReporter
     End Sub
 
     ''' <summary>
-    ''' Sizes the group sections for numGroups groups, each with room for maxGroupVars grouping
-    ''' variables (index 0 unused in both).
+    ''' Sizes the group sections for at least numGroups groups, each with room for maxGroupVars
+    ''' grouping variables (index 0 unused in both), and keeps the names the groups hold: the rose
+    ''' plots call it after the report's tables have named them.
     ''' </summary>
     Public Sub ResizeGroups(ByVal numGroups As Integer, ByVal maxGroupVars As Integer, ByVal groupVars() As Integer, ByVal numGroupVars As Integer, ByRef sections() As ReportTypes.SectionInfo)
         Dim g As Integer
-        Dim n As Integer = Math.Max(maxGroupVars, numGroupVars)
-        ReDim sections(numGroups)
-        For g = 1 To numGroups
+        Dim n As Integer = Math.Max(1, Math.Max(maxGroupVars, numGroupVars))
+        If sections Is Nothing OrElse UBound(sections) < numGroups Then ReDim Preserve sections(numGroups)
+        For g = 1 To UBound(sections)
             With sections(g)
-                ReDim .CGLabel(n), .ElementVar(n), .GroupCount(n), .GroupValue(n), .GrpString(n), .Items(n), .Labels(n)
-                ReDim .LevelCodes(n), .LevelIndex(n), .LevelValues(n), .V(n), .Values(n), .VarName(n), .VNum(n)
+                If .Labels Is Nothing OrElse UBound(.Labels) < n Then ReDim Preserve .Labels(n)
+                ReDim .VNum(n)
                 For i As Integer = 1 To Math.Min(n, numGroupVars)
                     If groupVars IsNot Nothing AndAlso i <= UBound(groupVars) Then .VNum(i) = groupVars(i)
                 Next

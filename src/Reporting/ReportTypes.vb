@@ -907,21 +907,73 @@ Partial Module ReportTypes
     ''' Labels and values of one group section of a report. The value arrays hold the grouping
     ''' variable's values, text or numbers.
     ''' </summary>
+    ''' <summary>
+    ''' One group of the rose report: its name (Labels, from index 1) and the number of its group
+    ''' variable (VNum), which the tables and the rose plots read under the names below.
+    ''' </summary>
     Public Structure SectionInfo
-        Public CGLabel() As Object
-        Public ElementVar() As Object
-        Public GroupCount() As Integer
-        Public GroupValue() As Object
-        Public GrpString() As Object
-        Public Items() As Object
         Public Labels() As Object
-        Public LevelCodes() As Integer
-        Public LevelIndex() As Integer
-        Public LevelValues() As Object
-        Public V() As Object
-        Public Values() As Object
-        Public VarName() As Object
         Public VNum() As Integer
+        Public ReadOnly Property CGLabel As Object()
+            Get
+                Return Labels
+            End Get
+        End Property
+        Public ReadOnly Property ElementVar As Object()
+            Get
+                Return Labels
+            End Get
+        End Property
+        Public ReadOnly Property GroupValue As Object()
+            Get
+                Return Labels
+            End Get
+        End Property
+        Public ReadOnly Property GrpString As Object()
+            Get
+                Return Labels
+            End Get
+        End Property
+        Public ReadOnly Property Items As Object()
+            Get
+                Return Labels
+            End Get
+        End Property
+        Public ReadOnly Property LevelValues As Object()
+            Get
+                Return Labels
+            End Get
+        End Property
+        Public ReadOnly Property V As Object()
+            Get
+                Return Labels
+            End Get
+        End Property
+        Public ReadOnly Property Values As Object()
+            Get
+                Return Labels
+            End Get
+        End Property
+        Public ReadOnly Property VarName As Object()
+            Get
+                Return Labels
+            End Get
+        End Property
+        Public ReadOnly Property GroupCount As Integer()
+            Get
+                Return VNum
+            End Get
+        End Property
+        Public ReadOnly Property LevelCodes As Integer()
+            Get
+                Return VNum
+            End Get
+        End Property
+        Public ReadOnly Property LevelIndex As Integer()
+            Get
+                Return VNum
+            End Get
+        End Property
     End Structure
 
     ''' <summary>

@@ -471,8 +471,8 @@ Partial Module RoseStatistics
                         limitArg = 1 - (alpha / 2)
                         limitDf = .Count - 1
                         chiHigh = .Count * (1 - .RBar) / NormalDistribution.ChiSquareQuantile(limitArg, limitDf)
-                        .KappaLimits.Lower = 1 + Math.Sqrt(1 + (3 * chiLow)) / (4 * chiLow)
-                        .KappaLimits.Upper = 1 + Math.Sqrt(1 + (3 * chiHigh)) / (4 * chiHigh)
+                        .KappaLimits.Lower = (1 + Math.Sqrt(1 + (3 * chiLow))) / (4 * chiLow)
+                        .KappaLimits.Upper = (1 + Math.Sqrt(1 + (3 * chiHigh))) / (4 * chiHigh)
                     Else
                         .KappaLimits.Lower = -1.7E+308
                         .KappaLimits.Upper = -1.7E+308
