@@ -530,20 +530,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 297: the class is here, its entry is not.</summary>
-    Partial Class SectionModel
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (SectionModel) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 299: the class is here, its entry is not.</summary>
-    Partial Class FrameAnalysis
-        Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (FrameAnalysis) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedures 427, 429, 430: the class is here, its entry is not.</summary>
     Partial Class BoxPlotDataBuilder
         Friend Sub BuildModel(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

@@ -38,4 +38,41 @@ Public Class CircularNetworkDataToolTests
         ReportRun.AssertShows(report, 0.0484, 0.00005)
     End Sub
 
+    ''' <summary>The panel of the data matching: group variable C1, matching variable C2, the other variable fields cleared.</summary>
+    Private Shared Sub MatchOnSecondColumn(ByVal p As FENBEFEN.PanelFrm)
+        For Each k As Integer In {1, 4, 5, 6}
+            p.Textbox1(k).Text = ""
+        Next
+        p.Textbox1(2).Text = "1"
+        p.Textbox1(3).Text = "2"
+    End Sub
+
+    ''' <summary>
+    ''' Optimal matching of the treatment rows (group 1) x = 1.0, 1.5 with the controls 1.4, 0.0, 5.0
+    ''' on the Mahalanobis distance of x, |difference| / 1.895257 (the standard deviation of the five
+    ''' values): 1.0 with 0.0 and 1.5 with 1.4 cost 0.527633 + 0.052763 = 0.580396, less than the
+    ''' 0.211053 + 0.791449 of pairing 1.0 first with its nearest control.
+    ''' </summary>
+    <Fact>
+    Public Sub OptimalMatchingTakesTheLeastTotalDistance()
+        Dim rows()() As String = {({"1", "1.0"}), ({"1", "1.5"}), ({"0", "1.4"}), ({"0", "0.0"}), ({"0", "5.0"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_297_DataMatchOptimal, 297, AddressOf MatchOnSecondColumn)
+        ReportRun.AssertShows(report, 0.52763, 0.000005)
+        ReportRun.AssertShows(report, 0.05276, 0.000005)
+        ReportRun.AssertShows(report, 0.5804, 0.000005)
+    End Sub
+
+    ''' <summary>
+    ''' Greedy matching of the treatment rows x = 1.0, 3.0 with the controls 1.2, 2.6, 9.0: each takes
+    ''' its nearest control, 0.2 / 3.269251 = 0.061176 and 0.4 / 3.269251 = 0.122352 (the standard
+    ''' deviation of the five values), whatever the order.
+    ''' </summary>
+    <Fact>
+    Public Sub GreedyMatchingTakesTheNearestControl()
+        Dim rows()() As String = {({"1", "1.0"}), ({"1", "3.0"}), ({"0", "1.2"}), ({"0", "2.6"}), ({"0", "9.0"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_299_DataMatchGreedy, 299, AddressOf MatchOnSecondColumn)
+        ReportRun.AssertShows(report, 0.06118, 0.000005)
+        ReportRun.AssertShows(report, 0.12235, 0.000005)
+    End Sub
+
 End Class
