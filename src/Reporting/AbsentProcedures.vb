@@ -446,13 +446,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 298.</summary>
-    Friend NotInheritable Class CrosstabBuilder
-        Friend Sub BuildCrosstab(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (CrosstabBuilder) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 300.</summary>
     Friend NotInheritable Class BoxCoxScatterReport
         Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

@@ -75,4 +75,27 @@ Public Class CircularNetworkDataToolTests
         ReportRun.AssertShows(report, 0.12235, 0.000005)
     End Sub
 
+    ''' <summary>
+    ''' Five propensity strata of the scores 0.12 0.30 0.31 0.45 0.50 0.62 0.70 0.71 0.88 0.93 (the
+    ''' treatment rows 0.12 0.45 0.62 0.71 0.88): cut at the 2nd, 4th, 6th and 8th smallest scores,
+    ''' each stratum holds a pair, and the treatment less control mean scores are -0.18, 0.14, 0.12,
+    ''' 0.01 and -0.05.
+    ''' </summary>
+    <Fact>
+    Public Sub PropensityStrataCutAtTheQuantiles()
+        Dim rows()() As String = {({"1", "0.12"}), ({"0", "0.30"}), ({"0", "0.31"}), ({"1", "0.45"}), ({"0", "0.50"}), ({"1", "0.62"}), ({"0", "0.70"}), ({"1", "0.71"}), ({"1", "0.88"}), ({"0", "0.93"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_298_PropensityStrat, 298,
+            Sub(p)
+                p.Textbox1(1).Text = "2"
+                p.Textbox1(2).Text = "1"
+                p.Textbox1(6).Text = ""
+                p.Textbox1(8).Text = ""
+            End Sub)
+        ReportRun.AssertShows(report, -0.18, 0.000005)
+        ReportRun.AssertShows(report, 0.14, 0.000005)
+        ReportRun.AssertShows(report, 0.12, 0.000005)
+        ReportRun.AssertShows(report, 0.01, 0.000005)
+        ReportRun.AssertShows(report, -0.05, 0.000005)
+    End Sub
+
 End Class
