@@ -87,13 +87,63 @@ Namespace Reporting
                         lines(13) = .BuildCheckBox("Assignments", 1, 0, 0, "", 0, 0)
                     End With
                 Case 366
-                    Throw New NotImplementedException("layout 366 (LineRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 9
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "From node variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "To node variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Distance variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(9) = .BuildCheckBox("Maximum spanning tree", 0, 0, 0, "", 0, 0)
+                        lines(6) = .BuildCheckBox("Spanning tree", 1, 0, 0, "", 0, 0)
+                        lines(5) = .BuildCheckBox("Summary", 1, 0, 0, "", 0, 0)
+                    End With
                 Case 367
-                    Throw New NotImplementedException("layout 367 (LineRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 12
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "From node variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "To node variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Distance variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(11) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Start node", "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(12) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "End node", "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(10) = .BuildCheckBox("Arcs go both ways", 0, 0, 0, "", 0, 0)
+                        lines(6) = .BuildCheckBox("Shortest route", 1, 0, 0, "", 0, 0)
+                        lines(5) = .BuildCheckBox("Distances from the start", 1, 0, 0, "", 0, 0)
+                    End With
                 Case 368
-                    Throw New NotImplementedException("layout 368 (LineRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 12
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "From node variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "To node variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Capacity variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(11) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Source node", "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(12) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Sink node", "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(6) = .BuildCheckBox("Flows", 1, 0, 0, "", 0, 0)
+                        lines(5) = .BuildCheckBox("Minimum cut", 1, 0, 0, "", 0, 0)
+                    End With
                 Case 369
-                    Throw New NotImplementedException("layout 369 (LineRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 16
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "From node variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "To node variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Cost variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(4) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Capacity variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(15) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Node variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(16) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Supply variable (demand negative)", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(9) = .BuildCheckBox("Maximize", 0, 0, 0, "", 0, 0)
+                        lines(6) = .BuildCheckBox("Flows", 1, 0, 0, "", 0, 0)
+                        lines(5) = .BuildCheckBox("Nodes", 1, 0, 0, "", 0, 0)
+                    End With
             End Select
         End Sub
     End Module

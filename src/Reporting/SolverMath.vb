@@ -169,72 +169,7 @@ Module SolverMath
             model.Level = colCount + rowCount + 2
             model.Rows = cellCount + rowCount + 2 * colCount
             model.Steps = stepMode
-            ' Columns (Integer.MaxValue / 4 = 536870911) is the solver's no-limit value, so every
-            ' cost must stay well below it.
-            model.Columns = CInt(Int(maxInt / 4.0#))
-            ' Groups stays 1 unless the solver finds the network infeasible.
-            model.Groups = 1
-            model.Order = 10000
-            model.Degree = 10000000
-            model.TrialCount = model.Rows
-            model.Hits = model.Rows
-            model.Cutoff = model.Rows
-            model.Reserve = model.Rows
-            model.Quota = model.Level
-            model.Major = model.Rows
-            model.Span = model.Level
-            model.Width = model.Rows
-            model.Height = model.Level
-            model.Depth = model.Rows
-            model.Gain = model.Level
-            model.Scale = model.Level
-            model.Limit = model.Rows
-            model.Version = model.Rows
-            model.Misses = model.Level
-            model.Passes = model.Rows
-            model.Failures = model.Level
-            model.Retries = model.Rows
-            model.Margin = model.Level
-            model.Spread = model.Level
-            model.Radius = model.Level
-            model.Gap = model.Rows
-            model.Phase = model.Level
-            model.Slope = model.Level
-            model.Bias = model.Level
-            model.Rate = model.Level
-            model.Epoch = model.Level
-            model.Revision = model.Level
-            model.Build = model.Level
-
-            ReDim model.ArmSizes(model.TrialCount)
-            ReDim model.GroupIndexes(model.Hits)
-            ReDim model.Matrix(model.Cutoff)
-            ReDim model.Thresholds(model.Reserve)
-            ReDim model.Counts(model.Quota)
-            ReDim model.Pattern(model.Major)
-            ReDim model.Bounds(model.Span)
-            ReDim model.Indexes(model.Width)
-            ReDim model.Totals(model.Height)
-            ReDim model.Margins(model.Depth)
-            ReDim model.Flags(model.Gain)
-            ReDim model.Masks(model.Scale)
-            ReDim model.Scores(model.Limit)
-            ReDim model.Corrections(model.Version)
-            ReDim model.Weights(model.Misses)
-            ReDim model.Ranks(model.Passes)
-            ReDim model.Orders(model.Failures)
-            ReDim model.SequenceOrders(model.Retries)
-            ReDim model.Lengths(model.Margin)
-            ReDim model.Starts(model.Spread)
-            ReDim model.Sums(model.Radius)
-            ReDim model.Ends(model.Gap)
-            ReDim model.Variances(model.Phase)
-            ReDim model.Sizes(model.Slope)
-            ReDim model.Codes(model.Bias)
-            ReDim model.Ranges(model.Rate)
-            ReDim model.Signs(model.Epoch)
-            ReDim model.Quotas(model.Revision)
-            ReDim model.Shifts(model.Build)
+            SizeNetwork(model)
 
             arcIndex = 0
             For col = 1 To colCount
@@ -284,23 +219,148 @@ Module SolverMath
 
             NoteWriter.AppendText(panel.RichTextBox_Notes, model.Comment & StringTable.GetString(996561))
             ProgressReporter.DoEvents2()
-            BuildAdjacencyLists(model)
-            ' Reduced costs start equal to the costs, with every price at zero.
-            For k = 1 To model.Rows
-                model.Scores(k) = model.Matrix(k)
-            Next k
-            ' Cycles 0 makes SolveNetworkFlow run its setup.
-            model.Cycles = 0
-            ' Corrections keeps the capacities before the solver changes Thresholds.
-            For k = 1 To model.Rows
-                model.Corrections(k) = model.Thresholds(k)
-            Next k
-            SolveNetworkFlow(model, panel)
+            SolveNetwork(model, panel)
             failed = False
         Catch ex As Exception
             failed = True
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Sizes the solver's arrays for model.Level nodes and model.Rows arcs and sets its limits:
+    ''' Columns, Integer.MaxValue / 4, stands for no limit, so costs and capacities stay below it.
+    ''' </summary>
+    Public Sub SizeNetwork(ByRef model As StudyData.ModelSettings)
+        Dim maxInt As Integer = Integer.MaxValue
+        ' Columns (Integer.MaxValue / 4 = 536870911) is the solver's no-limit value, so every
+        ' cost must stay well below it.
+        model.Columns = CInt(Int(maxInt / 4.0#))
+        ' Groups stays 1 unless the solver finds the network infeasible.
+        model.Groups = 1
+        model.Order = 10000
+        model.Degree = 10000000
+        model.TrialCount = model.Rows
+        model.Hits = model.Rows
+        model.Cutoff = model.Rows
+        model.Reserve = model.Rows
+        model.Quota = model.Level
+        model.Major = model.Rows
+        model.Span = model.Level
+        model.Width = model.Rows
+        model.Height = model.Level
+        model.Depth = model.Rows
+        model.Gain = model.Level
+        model.Scale = model.Level
+        model.Limit = model.Rows
+        model.Version = model.Rows
+        model.Misses = model.Level
+        model.Passes = model.Rows
+        model.Failures = model.Level
+        model.Retries = model.Rows
+        model.Margin = model.Level
+        model.Spread = model.Level
+        model.Radius = model.Level
+        model.Gap = model.Rows
+        model.Phase = model.Level
+        model.Slope = model.Level
+        model.Bias = model.Level
+        model.Rate = model.Level
+        model.Epoch = model.Level
+        model.Revision = model.Level
+        model.Build = model.Level
+
+        ReDim model.ArmSizes(model.TrialCount)
+        ReDim model.GroupIndexes(model.Hits)
+        ReDim model.Matrix(model.Cutoff)
+        ReDim model.Thresholds(model.Reserve)
+        ReDim model.Counts(model.Quota)
+        ReDim model.Pattern(model.Major)
+        ReDim model.Bounds(model.Span)
+        ReDim model.Indexes(model.Width)
+        ReDim model.Totals(model.Height)
+        ReDim model.Margins(model.Depth)
+        ReDim model.Flags(model.Gain)
+        ReDim model.Masks(model.Scale)
+        ReDim model.Scores(model.Limit)
+        ReDim model.Corrections(model.Version)
+        ReDim model.Weights(model.Misses)
+        ReDim model.Ranks(model.Passes)
+        ReDim model.Orders(model.Failures)
+        ReDim model.SequenceOrders(model.Retries)
+        ReDim model.Lengths(model.Margin)
+        ReDim model.Starts(model.Spread)
+        ReDim model.Sums(model.Radius)
+        ReDim model.Ends(model.Gap)
+        ReDim model.Variances(model.Phase)
+        ReDim model.Sizes(model.Slope)
+        ReDim model.Codes(model.Bias)
+        ReDim model.Ranges(model.Rate)
+        ReDim model.Signs(model.Epoch)
+        ReDim model.Quotas(model.Revision)
+        ReDim model.Shifts(model.Build)
+    End Sub
+
+    ''' <summary>
+    ''' Solves the network the model holds: arcs 1 to Rows from ArmSizes to GroupIndexes with costs
+    ''' Matrix and capacities Thresholds, nodes 1 to Level needing Counts (minus a node's supply).
+    ''' Pattern(arc) is then its flow; model.Groups 0 tells that no flow meets the needs.
+    ''' </summary>
+    Public Sub SolveNetwork(ByRef model As StudyData.ModelSettings, ByRef panel As FENBEFEN.PanelFrm)
+        Dim k As Integer
+        BuildAdjacencyLists(model)
+        ' Reduced costs start equal to the costs, with every price at zero.
+        For k = 1 To model.Rows
+            model.Scores(k) = model.Matrix(k)
+        Next k
+        ' Cycles 0 makes SolveNetworkFlow run its setup.
+        model.Cycles = 0
+        ' Corrections keeps the capacities before the solver changes Thresholds.
+        For k = 1 To model.Rows
+            model.Corrections(k) = model.Thresholds(k)
+        Next k
+        SolveNetworkFlow(model, panel)
+    End Sub
+
+    ''' <summary>
+    ''' The minimum-cost flow of a network of nodeCount nodes: arcs 1 to arcCount from tails to
+    ''' heads with costs and capacities (below 0 for no limit), supplies(node) sent from a node
+    ''' (below 0 taken in), solved by SolveNetwork in whole units. The costs go to the solver as
+    ''' they are where all are whole numbers, else scaled so the largest is a million. flows(arc)
+    ''' gets each arc's flow; False where no flow meets the supplies.
+    ''' </summary>
+    Public Function SolveMinimumCostFlow(ByVal nodeCount As Integer, ByVal arcCount As Integer, ByVal tails() As Integer, ByVal heads() As Integer, ByVal costs() As Double, ByVal capacities() As Double, ByVal supplies() As Double, ByRef flows() As Double, ByVal panel As FENBEFEN.PanelFrm) As Boolean
+        Dim model As StudyData.ModelSettings
+        Dim k As Integer
+        Dim largest As Double = 0, unlimited As Double = 1
+        For k = 1 To arcCount
+            largest = Math.Max(largest, Math.Abs(costs(k)))
+            If capacities(k) > 0 Then unlimited += capacities(k)
+        Next k
+        For k = 1 To nodeCount
+            unlimited += Math.Abs(supplies(k))
+        Next k
+        Dim scale As Double = 1
+        If largest > 1000000.0# OrElse Enumerable.Range(1, arcCount).Any(Function(a) costs(a) <> Math.Round(costs(a))) Then scale = 1000000.0# / largest
+        model.Level = nodeCount
+        model.Rows = arcCount
+        SizeNetwork(model)
+        unlimited = Math.Min(unlimited, model.Columns / 4)
+        For k = 1 To arcCount
+            model.ArmSizes(k) = tails(k)
+            model.GroupIndexes(k) = heads(k)
+            model.Matrix(k) = CInt(Math.Round(costs(k) * scale))
+            model.Thresholds(k) = CInt(If(capacities(k) < 0, unlimited, Math.Round(capacities(k))))
+        Next k
+        For k = 1 To nodeCount
+            model.Counts(k) = -CInt(Math.Round(supplies(k)))
+        Next k
+        SolveNetwork(model, panel)
+        ReDim flows(arcCount)
+        For k = 1 To arcCount
+            flows(k) = model.Pattern(k)
+        Next k
+        Return model.Groups <> 0
+    End Function
 
     ''' <summary>
     ''' Threads each arc into two singly linked lists in arc order. One is the outgoing list of its
@@ -714,9 +774,10 @@ MainLoop:
                     positive = 0
                 End If
                 model.BatchSize += 1
-                ' Hard stop once BatchSize passes model.Seed. It returns without marking the
-                ' network infeasible.
-                If model.BatchSize > model.Seed Then Return
+                ' Hard stop once BatchSize passes the iteration limit, model.Degree (10000000, set
+                ' by RunOptimalPartition and SizeNetwork). It returns without marking the network
+                ' infeasible.
+                If model.BatchSize > model.Degree Then Return
                 If model.BatchSize < 10000 Then
                     If model.BatchSize Mod 100 = 0 Then
                         NoteWriter.AppendText(panel.RichTextBox_Notes, model.Comment & StringTable.GetString(997107) & model.BatchSize)

@@ -98,4 +98,89 @@ Public Class CircularNetworkDataToolTests
         ReportRun.AssertShows(report, -0.05, 0.000005)
     End Sub
 
+    ''' <summary>The arcs A-B 4.5, A-C 2.25, B-C 1.5, B-D 5.75, C-D 8.5, C-E 10.25, D-E 2.5 (from, to, distance).</summary>
+    Private Shared ReadOnly Arcs()() As String = {({"A", "B", "4.5"}), ({"A", "C", "2.25"}), ({"B", "C", "1.5"}), ({"B", "D", "5.75"}), ({"C", "D", "8.5"}), ({"C", "E", "10.25"}), ({"D", "E", "2.5"})}
+
+    ''' <summary>The network panels' arc variables: from C1, to C2, distance, cost or capacity C3.</summary>
+    Private Shared Sub ArcColumns(ByVal p As FENBEFEN.PanelFrm)
+        p.Textbox1(2).Text = "1"
+        p.Textbox1(3).Text = "2"
+        p.Textbox1(1).Text = "3"
+    End Sub
+
+    ''' <summary>
+    ''' Kruskal's tree of the arcs: B-C 1.5, A-C 2.25, D-E 2.5, then A-B would close a cycle and
+    ''' B-D 5.75 joins D and E: total 12.
+    ''' </summary>
+    <Fact>
+    Public Sub MinimumSpanningTreeOfFiveNodes()
+        Dim report = MultivariateTests.RunFromNavigator(Arcs, Function(n) n.P_366_MST, 366, AddressOf ArcColumns)
+        ReportRun.AssertShows(report, 12, 0.000001)
+    End Sub
+
+    ''' <summary>
+    ''' From A to E along the arcs' directions: A-C-E 12.5, shorter than A-B-D-E 12.75 and
+    ''' A-C-D-E 13.25.
+    ''' </summary>
+    <Fact>
+    Public Sub ShortestRouteFromAToE()
+        Dim report = MultivariateTests.RunFromNavigator(Arcs, Function(n) n.P_367_SR, 367,
+            Sub(p)
+                ArcColumns(p)
+                p.Textbox1(11).Text = "A"
+                p.Textbox1(12).Text = "E"
+            End Sub)
+        ReportRun.AssertShows(report, 12.5, 0.000001)
+    End Sub
+
+    ''' <summary>
+    ''' The maximum flow from A to E with capacities A-B 4, A-C 3, B-C 1, B-D 7, C-D 9, C-E 11, D-E 2:
+    ''' A-C-E 3, A-B-C-E 1 and A-B-D-E 2 fill the cut A-C, B-C, D-E of capacity 6.
+    ''' </summary>
+    <Fact>
+    Public Sub MaximumFlowFillsTheMinimumCut()
+        Dim rows()() As String = {({"A", "B", "4"}), ({"A", "C", "3"}), ({"B", "C", "1"}), ({"B", "D", "7"}), ({"C", "D", "9"}), ({"C", "E", "11"}), ({"D", "E", "2"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_368_MF, 368,
+            Sub(p)
+                ArcColumns(p)
+                p.Textbox1(11).Text = "A"
+                p.Textbox1(12).Text = "E"
+            End Sub)
+        ReportRun.AssertShows(report, 6, 0.000001)
+    End Sub
+
+    ''' <summary>The arcs with capacities 4 2 1 5 8 10 2 (C4), and A supplying 4 units that E needs (C5, C6).</summary>
+    Private Shared Function ArcsWithSupplies() As String()()
+        Dim capacities() As String = {"4", "2", "1", "5", "8", "10", "2"}
+        Return Enumerable.Range(0, 7).Select(Function(k) Arcs(k).Concat({capacities(k), If(k = 0, "A", If(k = 1, "E", "")), If(k = 0, "4", If(k = 1, "-4", ""))}).ToArray()).ToArray()
+    End Function
+
+    ''' <summary>
+    ''' Four units from A to E at the least cost within the capacities: two along A-C-E (12.5 a unit,
+    ''' A-C holds 2) and two along A-B-D-E (12.75, D-E holds 2), 25 + 25.5 = 50.5.
+    ''' </summary>
+    <Fact>
+    Public Sub MinimumCostFlowWithinCapacities()
+        Dim report = MultivariateTests.RunFromNavigator(ArcsWithSupplies(), Function(n) n.P_369_MCCF, 369,
+            Sub(p)
+                ArcColumns(p)
+                p.Textbox1(4).Text = "4"
+                p.Textbox1(15).Text = "5"
+                p.Textbox1(16).Text = "6"
+            End Sub)
+        ReportRun.AssertShows(report, 50.5, 0.000001)
+    End Sub
+
+    ''' <summary>Without capacities all four units go along the cheapest route A-C-E: 4 x 12.5 = 50.</summary>
+    <Fact>
+    Public Sub TransshipmentTakesTheCheapestRoute()
+        Dim report = MultivariateTests.RunFromNavigator(ArcsWithSupplies(), Function(n) n.P_380_Transship, 380,
+            Sub(p)
+                ArcColumns(p)
+                p.Textbox1(15).Text = "5"
+                p.Textbox1(16).Text = "6"
+            End Sub)
+        ReportRun.AssertShows(report, 50, 0.000001)
+    End Sub
+
 End Class
