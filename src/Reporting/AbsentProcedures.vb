@@ -222,13 +222,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 84.</summary>
-    Friend NotInheritable Class ReportBuilder3
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder3) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 91.</summary>
     Friend NotInheritable Class EquivalenceReport2
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

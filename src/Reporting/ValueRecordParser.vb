@@ -19,7 +19,9 @@ Namespace Reporting
                 Case 83
                     Throw New NotImplementedException("layout 83 (ValueRecordParser) is not in this build")
                 Case 84
-                    Throw New NotImplementedException("layout 84 (ValueRecordParser) is not in this build")
+                    ' The linear program's panel, which procedure 84 shares with procedure 361.
+                    Dim linearProgram As Integer = 361
+                    LineRecordParser.Parse(linearProgram, text, count, lines, calculator)
                 Case 85
                     Throw New NotImplementedException("layout 85 (ValueRecordParser) is not in this build")
                 Case 86
