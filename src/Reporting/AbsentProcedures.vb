@@ -236,13 +236,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 93.</summary>
-    Friend NotInheritable Class ToleranceReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ToleranceReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 96.</summary>
     Friend NotInheritable Class BreakReportBuilder
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -369,13 +362,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 184.</summary>
-    Friend NotInheritable Class BudgetAllocationReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (BudgetAllocationReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 186.</summary>
     Friend NotInheritable Class ReportBuilder2
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -404,13 +390,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 260.</summary>
-    Friend NotInheritable Class OrdinalRegressionReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (OrdinalRegressionReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 262.</summary>
     Friend NotInheritable Class SurvivalTableBuilder
         Friend Sub LoadSurvivalReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -432,13 +411,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 287.</summary>
-    Friend NotInheritable Class ReportBuilder28
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder28) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 300.</summary>
     Friend NotInheritable Class BoxCoxScatterReport
         Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -457,13 +429,6 @@ Namespace Reporting
     Friend NotInheritable Class BoxCoxReport
         Friend Sub RunBoxCoxAnalysis(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (BoxCoxReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 304.</summary>
-    Friend NotInheritable Class ReportGenerator
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportGenerator) is not in this build")
         End Sub
     End Class
 

@@ -22,7 +22,19 @@ Namespace Reporting
                         lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                     End With
                 Case 304
-                    Throw New NotImplementedException("layout 304 (MetaRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 7
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(1) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Subjects", "20", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(2) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Treatments", "A B", 0, 0, 200, 0, 0, "", 0, 0, 0, 0)
+                        lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Block size (0 none)", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(4) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Random seed (0 from the clock)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(5) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVarOutput_49, "Store the treatments in", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(6) = .BuildCheckBox("List", 1, 0, 0, "", 0, 0)
+                        lines(7) = .BuildCheckBox("Counts", 1, 0, 0, "", 0, 0)
+                    End With
                 Case 305
                     text = "Variables"
                     count = 2

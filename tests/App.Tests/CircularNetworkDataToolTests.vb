@@ -183,4 +183,92 @@ Public Class CircularNetworkDataToolTests
         ReportRun.AssertShows(report, 50, 0.000001)
     End Sub
 
+    ''' <summary>The data sheet's cell of row and column (1-based) as text.</summary>
+    Private Shared Function SheetText(ByVal row As Integer, ByVal column As Integer) As String
+        Return AppContext.ActiveDocument.Grid.DataSheet.GetText(row - 1, column - 1)
+    End Function
+
+    ''' <summary>The data report lists the values of the chosen variables row by row.</summary>
+    <Fact>
+    Public Sub DataReportListsTheValues()
+        Dim rows()() As String = {({"1.5", "7"}), ({"2.75", "8"}), ({"4.125", "9"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_093_DataReport, 93, Sub(p) p.Textbox1(1).Text = "1 2")
+        ReportRun.AssertShows(report, 2.75, 0.000001)
+        ReportRun.AssertShows(report, 4.125, 0.000001)
+    End Sub
+
+    ''' <summary>
+    ''' From 2024-01-01 08:00 to 2024-01-03 20:00 is 60 hours, from 2024-02-28 00:00 to 2024-03-01
+    ''' 06:00 (a leap year) 54 hours; their mean 57.
+    ''' </summary>
+    <Fact>
+    Public Sub TimeCalculationInHours()
+        Dim rows()() As String = {({"2024-01-01 08:00", "2024-01-03 20:00"}), ({"2024-02-28 00:00", "2024-03-01 06:00"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_184_TimeCalc_1, 184,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(2).Text = "2"
+                p.Textbox1(3).Text = "1"
+            End Sub)
+        ReportRun.AssertShows(report, 60, 0.000001)
+        ReportRun.AssertShows(report, 54, 0.000001)
+        ReportRun.AssertShows(report, 57, 0.000001)
+    End Sub
+
+    ''' <summary>
+    ''' Merging a file of ID and Score by the sheet's ID column (1, 2, 3): the file's rows for 2 and
+    ''' 1 land in sheet rows 2 and 1 of the new Score column, row 3 stays empty.
+    ''' </summary>
+    <Fact>
+    Public Sub DataMergeByKey()
+        Dim path As String = IO.Path.GetTempFileName()
+        IO.File.WriteAllText(path, "ID" & vbTab & "Score" & vbLf & "2" & vbTab & "7.5" & vbLf & "1" & vbTab & "3.25" & vbLf)
+        Dim rows()() As String = {({"1"}), ({"2"}), ({"3"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_260_DataMerge, 260,
+            Sub(p)
+                AppContext.ActiveDocument.MainForm.VariableSheet.SetValue(0, 0, "ID")
+                p.Textbox1(1).Text = path
+                p.Textbox1(2).Text = "1"
+            End Sub)
+        IO.File.Delete(path)
+        Assert.Equal("3.25", SheetText(1, 2))
+        Assert.Equal("7.5", SheetText(2, 2))
+        Assert.Equal("", SheetText(3, 2))
+    End Sub
+
+    ''' <summary>Fifty draws of Uniform(2, 4) go into C1, each between 2 and 4.</summary>
+    <Fact>
+    Public Sub DataSimulationFillsTheColumn()
+        Dim rows()() As String = {({""})}
+        MultivariateTests.RunFromNavigator(rows, Function(n) n.P_287_DataSim_2, 287,
+            Sub(p)
+                p.Textbox1(1).Text = "Uniform(2, 4)"
+                p.Combobox1(3).Text = "50"
+                p.Textbox1(30).Text = "1"
+            End Sub)
+        Dim values = Enumerable.Range(1, 50).Select(Function(r) Double.Parse(SheetText(r, 1), Globalization.CultureInfo.InvariantCulture)).ToList()
+        Assert.True(values.All(Function(v) v >= 2 AndAlso v <= 4))
+        Assert.Equal("", SheetText(51, 1))
+    End Sub
+
+    ''' <summary>Twelve subjects in permuted blocks of six over A, B, C: each block holds each treatment twice.</summary>
+    <Fact>
+    Public Sub RandomListInPermutedBlocks()
+        Dim rows()() As String = {({""})}
+        MultivariateTests.RunFromNavigator(rows, Function(n) n.P_304_RandLists, 304,
+            Sub(p)
+                p.Textbox1(1).Text = "12"
+                p.Textbox1(2).Text = "A B C"
+                p.Textbox1(3).Text = "6"
+                p.Textbox1(4).Text = "7"
+                p.Textbox1(5).Text = "1"
+            End Sub)
+        For Each block As Integer In {0, 6}
+            Dim treatments = Enumerable.Range(block + 1, 6).Select(Function(r) SheetText(r, 1)).ToList()
+            For Each t As String In {"A", "B", "C"}
+                Assert.Equal(2, treatments.Where(Function(x) x = t).Count())
+            Next
+        Next
+    End Sub
+
 End Class
