@@ -4,27 +4,6 @@
 ' throws NotImplementedException naming its procedure until the class is written.
 Namespace Reporting
 
-    ''' <summary>Procedure 1.</summary>
-    Friend NotInheritable Class FactorialAnovaReport
-        Friend Sub RenderChart(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (FactorialAnovaReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 3.</summary>
-    Friend NotInheritable Class AlignmentTable
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (AlignmentTable) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 4.</summary>
-    Friend NotInheritable Class ReportBuilder4
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder4) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 6.</summary>
     Friend NotInheritable Class DendrogramBuilder
         Friend Sub BuildClusterPlot(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -180,27 +159,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 47.</summary>
-    Friend NotInheritable Class ReportBuilder30
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder30) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedures 48, 53.</summary>
-    Friend NotInheritable Class ReportBuilder10
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder10) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 50.</summary>
-    Friend NotInheritable Class FitEngine
-        Friend Sub RunFit(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (FitEngine) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 54.</summary>
     Friend NotInheritable Class PlotReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -212,13 +170,6 @@ Namespace Reporting
     Friend NotInheritable Class RulerBuilder
         Friend Sub BuildRulers(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (RulerBuilder) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 83.</summary>
-    Friend NotInheritable Class ScatterPlotReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ScatterPlotReport) is not in this build")
         End Sub
     End Class
 
@@ -250,20 +201,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 100.</summary>
-    Friend NotInheritable Class WeibullReport
-        Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (WeibullReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 101.</summary>
-    Friend NotInheritable Class WeibullReportBuilder2
-        Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (WeibullReportBuilder2) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 104.</summary>
     Friend NotInheritable Class ReportBuilder29
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -278,24 +215,10 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 106.</summary>
-    Friend NotInheritable Class LowerLimitReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (LowerLimitReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 107.</summary>
     Friend NotInheritable Class VarianceReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (VarianceReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 108.</summary>
-    Friend NotInheritable Class HotellingReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (HotellingReport) is not in this build")
         End Sub
     End Class
 
@@ -306,41 +229,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 147.</summary>
-    Friend NotInheritable Class ReportBuilder
-        Friend Sub GenerateReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 150.</summary>
-    Friend NotInheritable Class SurvivalReportBuilder
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (SurvivalReportBuilder) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 151.</summary>
-    Friend NotInheritable Class ReportWriter2
-        Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportWriter2) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 154.</summary>
-    Friend NotInheritable Class ReportBuilder18
-        Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder18) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 155.</summary>
-    Friend NotInheritable Class T2Reporter
-        Friend Sub Build(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (T2Reporter) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 177.</summary>
     Friend NotInheritable Class FitReportBuilder
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -348,31 +236,10 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 181.</summary>
-    Friend NotInheritable Class PlotDataBuilder2
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (PlotDataBuilder2) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 182.</summary>
     Friend NotInheritable Class CrossOverReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (CrossOverReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 186.</summary>
-    Friend NotInheritable Class ReportBuilder2
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder2) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 187.</summary>
-    Friend NotInheritable Class XbarReportWriter
-        Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (XbarReportWriter) is not in this build")
         End Sub
     End Class
 
@@ -387,20 +254,6 @@ Namespace Reporting
     Friend NotInheritable Class QuasiLikelihoodReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (QuasiLikelihoodReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 262.</summary>
-    Friend NotInheritable Class SurvivalTableBuilder
-        Friend Sub LoadSurvivalReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (SurvivalTableBuilder) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 263.</summary>
-    Friend NotInheritable Class SurvivalReportWriter
-        Friend Sub WriteReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (SurvivalReportWriter) is not in this build")
         End Sub
     End Class
 
@@ -446,45 +299,10 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 375.</summary>
-    Friend NotInheritable Class PowerCalculator
-        Friend Sub Calculate(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (PowerCalculator) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 376.</summary>
-    Friend NotInheritable Class InflatedPoissonReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (InflatedPoissonReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 46: the class is here, its entry is not.</summary>
-    Partial Class GridBuilder
-        Friend Sub BuildGrid(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (GridBuilder) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 86: the class is here, its entry is not.</summary>
     Partial Class SampleBuffer
         Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (SampleBuffer) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 180: the class is here, its entry is not.</summary>
-    Partial Class PlotBuilder
-        Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (PlotBuilder) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedures 427, 429, 430: the class is here, its entry is not.</summary>
-    Partial Class BoxPlotDataBuilder
-        Friend Sub BuildModel(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (BoxPlotDataBuilder) is not in this build")
         End Sub
     End Class
 
