@@ -25,11 +25,4 @@ Namespace FENBEFEN
         End Sub
     End Class
 
-    ''' <summary>Procedure 401: the class is here, its entry is not.</summary>
-    Partial Class TwoMeansGSa
-        Friend Sub BuildDesignAndReport(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (TwoMeansGSa) is not in this build")
-        End Sub
-    End Class
-
 End Namespace
