@@ -159,20 +159,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 84.</summary>
-    Friend NotInheritable Class ReportBuilder3
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder3) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 93.</summary>
-    Friend NotInheritable Class ToleranceReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ToleranceReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 96.</summary>
     Friend NotInheritable Class BreakReportBuilder
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -222,13 +208,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 184.</summary>
-    Friend NotInheritable Class BudgetAllocationReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (BudgetAllocationReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 202.</summary>
     Friend NotInheritable Class DistanceReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -243,31 +222,10 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 260.</summary>
-    Friend NotInheritable Class OrdinalRegressionReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (OrdinalRegressionReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 282.</summary>
     Friend NotInheritable Class PieChartReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (PieChartReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 287.</summary>
-    Friend NotInheritable Class ReportBuilder28
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder28) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 298.</summary>
-    Friend NotInheritable Class CrosstabBuilder
-        Friend Sub BuildCrosstab(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (CrosstabBuilder) is not in this build")
         End Sub
     End Class
 
@@ -292,38 +250,10 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 304.</summary>
-    Friend NotInheritable Class ReportGenerator
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportGenerator) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 86: the class is here, its entry is not.</summary>
     Partial Class SampleBuffer
         Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (SampleBuffer) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 261: the class is here, its entry is not.</summary>
-    Partial Class GroupTableBuilder
-        Friend Sub BuildRosePlot(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (GroupTableBuilder) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 297: the class is here, its entry is not.</summary>
-    Partial Class SectionModel
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (SectionModel) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 299: the class is here, its entry is not.</summary>
-    Partial Class FrameAnalysis
-        Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (FrameAnalysis) is not in this build")
         End Sub
     End Class
 
