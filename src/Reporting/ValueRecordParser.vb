@@ -41,7 +41,9 @@ Namespace Reporting
                         lines(15) = .LinePlotCommand(PlotWriter.ChartState.Standard, 16, lines)
                     End With
                 Case 84
-                    Throw New NotImplementedException("layout 84 (ValueRecordParser) is not in this build")
+                    ' The linear program's panel, which procedure 84 shares with procedure 361.
+                    Dim linearProgram As Integer = 361
+                    LineRecordParser.Parse(linearProgram, text, count, lines, calculator)
                 Case 85
                     text = "Variables" & StringTable.GetString(233995) & "Reports" & StringTable.GetString(233995) & "Plots"
                     count = 70
