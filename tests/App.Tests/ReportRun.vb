@@ -40,11 +40,12 @@ Friend Module ReportRun
         Return text
     End Function
 
-    ''' <summary>Shows the main window and types the rows into its emptied data sheet.</summary>
+    ''' <summary>Shows the main window and types the rows into its emptied data sheet (the variable sheet emptied too).</summary>
     Sub TypeRows(ByVal rows()() As String)
         AppContext.ActiveDocument.MainForm.Show()
         Dim sheet = AppContext.ActiveDocument.Grid.DataSheet
         sheet.ClearRange(-1, -1, -1, -1, False)
+        AppContext.ActiveDocument.Grid.VariableSheet.ClearRange(-1, -1, -1, -1, False)
         For r As Integer = 0 To rows.Length - 1
             For c As Integer = 0 To rows(r).Length - 1
                 sheet.SetText(r, c, rows(r)(c))
