@@ -117,24 +117,10 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 35.</summary>
-    Friend NotInheritable Class RulerLayout
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (RulerLayout) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 36.</summary>
     Friend NotInheritable Class ForecastReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (ForecastReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 37.</summary>
-    Friend NotInheritable Class ReportBuilder15
-        Friend Sub LoadChartInputs(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder15) is not in this build")
         End Sub
     End Class
 

@@ -172,7 +172,7 @@ Namespace Reporting
             End If
             coefficients(order) = reflection
             If order <> 1 Then
-                Dim half As Integer = Int(order / 2 + 0.5)
+                Dim half As Integer = order \ 2
                 For t As Integer = 1 To half
                     Dim mirror As Integer = order - t
                     Dim temp As Double = coefficients(t)
@@ -247,7 +247,7 @@ Namespace Reporting
             End If
             coefficients(currentOrder) = reflection
             If currentOrder <> 1L Then
-                half = Int(currentOrder / 2 + 0.5)
+                half = currentOrder \ 2
                 For k = 1L To half
                     mirror = currentOrder - k
                     sum = coefficients(k)

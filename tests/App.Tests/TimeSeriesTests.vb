@@ -1,0 +1,60 @@
+Imports Reporting
+
+''' <summary>
+''' The time-series procedures (35-43) run from their menu items on typed series, against values
+''' worked independently (Python, the formulas stated in each comment); the panels' plots stay on.
+''' </summary>
+Public Class TimeSeriesTests
+
+    Private Shared ReadOnly Twelve() As String = {"12.1", "14.3", "11.8", "15.2", "13.7", "16.4", "12.9", "14.8", "17.1", "13.2", "15.9", "14.0"}
+    Private Shared ReadOnly Seasonal() As String = {"12.0", "15.6", "10.1", "18.9", "13.5", "17.8", "11.2", "21.4", "15.1", "19.7", "12.6", "23.5", "16.2", "21.9", "13.8", "25.8"}
+
+    Private Shared Function Column(ByVal ParamArray columns()() As String) As String()()
+        Return Enumerable.Range(0, columns(0).Length).Select(Function(k) columns.Select(Function(c) c(k)).ToArray()).ToArray()
+    End Function
+
+    ''' <summary>
+    ''' Twelve values about their mean 14.283333: autocovariances with divisor 12, c0 2.548056,
+    ''' r1 -0.378457, r2 0.364039; Ljung-Box Q(2) = 12 * 14 * (r1^2 / 11 + r2^2 / 10) = 4.413919,
+    ''' probability exp(-Q / 2) = 0.110035; Bartlett's error at lag 2 sqrt((1 + 2 r1^2) / 12) =
+    ''' 0.327422; partial autocorrelations (Durbin-Levinson) 0.257724 at lag 2 and -0.117579 at 4.
+    ''' </summary>
+    <Fact>
+    Public Sub Autocorrelations()
+        Dim report = MultivariateTests.RunFromNavigator(Column(Twelve), Function(n) n.P_035_AutoCorr_2, 35,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Combobox1(12).Text = "3"
+                p.Combobox1(13).Text = "4"
+                p.Textbox1(43).Text = ""
+                p.Textbox1(44).Text = ""
+            End Sub)
+        ReportRun.AssertShows(report, 2.548056, 0.000001)
+        ReportRun.AssertShows(report, -0.378457, 0.000001)
+        ReportRun.AssertShows(report, 0.327422, 0.000001)
+        ReportRun.AssertShows(report, 4.413919, 0.000005)
+        ReportRun.AssertShows(report, 0.110035, 0.000001)
+        ReportRun.AssertShows(report, 0.257724, 0.000001)
+        ReportRun.AssertShows(report, -0.117579, 0.000001)
+    End Sub
+
+    ''' <summary>
+    ''' Two series of twelve: at lag k the sum of (x(t) - mean x)(y(t + k) - mean y) / 12 over the
+    ''' standard deviations (divisor 12): 0.968829 at 0, -0.414796 at 1, 0.395643 at -2.
+    ''' </summary>
+    <Fact>
+    Public Sub CrossCorrelations()
+        Dim second() As String = {"5.2", "6.1", "4.8", "7.3", "5.9", "7.8", "5.5", "6.4", "8.2", "5.1", "7.0", "6.3"}
+        Dim report = MultivariateTests.RunFromNavigator(Column(Twelve, second), Function(n) n.P_037_CrossCorr_2, 37,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(2).Text = "2"
+                p.Combobox1(12).Text = "2"
+                p.Textbox1(43).Text = ""
+            End Sub)
+        ReportRun.AssertShows(report, 0.968829, 0.000001)
+        ReportRun.AssertShows(report, -0.414796, 0.000001)
+        ReportRun.AssertShows(report, 0.395643, 0.000001)
+    End Sub
+
+End Class
