@@ -152,20 +152,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 42.</summary>
-    Friend NotInheritable Class PerformanceReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (PerformanceReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 43.</summary>
-    Friend NotInheritable Class SectionReportGenerator
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (SectionReportGenerator) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 47.</summary>
     Friend NotInheritable Class ReportBuilder30
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

@@ -57,4 +57,48 @@ Public Class TimeSeriesTests
         ReportRun.AssertShows(report, 0.395643, 0.000001)
     End Sub
 
+    ''' <summary>
+    ''' The twelve values about their mean: periodogram |sum x(t) exp(-2 pi i t j / 12)|^2 / 12 at
+    ''' j = 1 and 5: 3.016859 and 7.436475; its mean over three neighbours (two at the ends) at j = 1
+    ''' and 6: 1.983846 and 4.524904.
+    ''' </summary>
+    <Fact>
+    Public Sub SpectralAnalysis()
+        Dim report = MultivariateTests.RunFromNavigator(Column(Twelve), Function(n) n.P_042_TSSA_3, 42,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Combobox1(9).Text = "3"
+            End Sub)
+        ReportRun.AssertShows(report, 3.016859, 0.000001)
+        ReportRun.AssertShows(report, 7.436475, 0.000001)
+        ReportRun.AssertShows(report, 1.983846, 0.000001)
+        ReportRun.AssertShows(report, 4.524904, 0.000001)
+    End Sub
+
+    ''' <summary>
+    ''' ARMA(1, 1) with phi 0.5 and theta 0.3, unit noise: rho(1) = (1 - phi theta)(phi - theta) /
+    ''' (1 + theta^2 - 2 phi theta) = 0.17 / 0.79 = 0.215190, rho(2) = phi rho(1) = 0.107595, the
+    ''' partial autocorrelation (rho(2) - rho(1)^2) / (1 - rho(1)^2) = 0.064264, the variance 0.79 /
+    ''' 0.75 = 1.053333; the spectrum (1 - theta)^2 / (1 - phi)^2 = 1.96 at 0 and (1 + theta)^2 / (1 +
+    ''' phi)^2 = 0.751111 at 1/2.
+    ''' </summary>
+    <Fact>
+    Public Sub TheoreticalArma()
+        Dim report = MultivariateTests.RunFromNavigator({}, Function(n) n.P_043_TSARMA_2, 43,
+            Sub(p)
+                p.Combobox1(1).Text = "0.5"
+                p.Combobox1(2).Text = "0.3"
+                p.Combobox1(5).Text = "4"
+                p.Combobox1(6).Text = "4"
+                p.Combobox1(20).Text = "50"
+                p.Textbox1(18).Text = ""
+            End Sub)
+        ReportRun.AssertShows(report, 0.21519, 0.000001)
+        ReportRun.AssertShows(report, 0.107595, 0.000001)
+        ReportRun.AssertShows(report, 0.064264, 0.000001)
+        ReportRun.AssertShows(report, 1.053333, 0.000001)
+        ReportRun.AssertShows(report, 1.96, 0.000001)
+        ReportRun.AssertShows(report, 0.751111, 0.000001)
+    End Sub
+
 End Class
