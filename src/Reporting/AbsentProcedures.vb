@@ -124,34 +124,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 38.</summary>
-    Friend NotInheritable Class ChartBuilder3
-        Friend Sub BuildChart(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ChartBuilder3) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 39.</summary>
-    Friend NotInheritable Class ReportChartBuilder
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportChartBuilder) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 40.</summary>
-    Friend NotInheritable Class PlotReport2
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (PlotReport2) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 41.</summary>
-    Friend NotInheritable Class PlotReport3
-        Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (PlotReport3) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 47.</summary>
     Friend NotInheritable Class ReportBuilder30
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

@@ -104,9 +104,11 @@ Module SmoothingOptimizer
     ''' <summary>
     ''' Mean one-step-ahead forecast error for the parameters in theta. Instructions 1 squares the
     ''' errors, 2 takes absolute values, and anything else takes absolute percent errors. ND = 2
-    ''' runs Holt, ND = 3 runs Winters; any other ND returns zero.
+    ''' runs Holt, ND = 3 runs Winters; any other ND returns zero. Given fitted, the one-step
+    ''' forecasts of y(2..N) (of y(1..N) for Winters) go into it, and past N to its end the
+    ''' forecasts from the state after y(N).
     ''' </summary>
-    Function ComputeSmoothingError(ByRef ND As Integer, ByRef NT As Integer, ByRef Instructions As Integer, ByRef theta As Double(), ByRef N As Integer, ByRef y As Double()) As Double
+    Function ComputeSmoothingError(ByRef ND As Integer, ByRef NT As Integer, ByRef Instructions As Integer, ByRef theta As Double(), ByRef N As Integer, ByRef y As Double(), Optional ByRef fitted() As Double = Nothing) As Double
         Dim W1 As Double
         Dim Zhat As Double
         Dim W2 As Double
@@ -160,12 +162,15 @@ Module SmoothingOptimizer
                     Ratio = W2
                 Next i
                 Ratio = -Ratio
-                For i = 1 To N - 1
+                For i = 1 To If(fitted Is Nothing, N - 1, N)
                     W1 = Theta1 * y(i) + (1.0# - Theta1) * (Zhat + Ratio)
                     W2 = Theta2 * (W1 - Zhat) + (1.0# - Theta2) * Ratio
                     Zhat = W1
                     Ratio = W2
+                    ' With fitted given, the last pass takes in y(N) for the forecasts past it.
+                    If i = N Then Exit For
                     yk = y(i + 1) - (W1 + W2)
+                    If fitted IsNot Nothing Then fitted(i + 1) = W1 + W2
                     Select Case Instructions
                         Case 1
                             SValue = SValue + yk * yk
@@ -182,6 +187,9 @@ Module SmoothingOptimizer
                             SValue = SValue + Temp
                     End Select
                 Next i
+                For i = N + 1 To If(fitted Is Nothing, 0, UBound(fitted))
+                    fitted(i) = W1 + (i - N) * W2
+                Next i
 
             Case 3
                 '	Winters three parameter exponential smoothing.
@@ -192,6 +200,7 @@ Module SmoothingOptimizer
                 Else
                     yk = y(1) - (W1 + W2) * pred(1)
                 End If
+                If fitted IsNot Nothing Then fitted(1) = y(1) - yk
                 Select Case Instructions
                     Case 1
                         SValue = SValue + yk * yk
@@ -206,7 +215,7 @@ Module SmoothingOptimizer
                         SValue = SValue + Temp
                 End Select
 
-                For i = 1 To N - 1
+                For i = 1 To If(fitted Is Nothing, N - 1, N)
                     ' Season positions run 1..Period. For example, with Period 4, i = 4 gives
                     ' CurrentIndex 4 and NextIndex 1.
                     CurrentIndex = ((i - 1) Mod Period) + 1
@@ -220,6 +229,7 @@ Module SmoothingOptimizer
                         pred(CurrentIndex) = Theta3 * (y(i) - W1) + (1.0# - Theta3) * pred(CurrentIndex)
                         Zhat = W1
                         Ratio = W2
+                        If i = N Then Exit For
                         yk = y(i + 1) - (W1 + W2 + pred(NextIndex))
                     Else
                         ' With a zero seasonal factor the level is not updated and keeps the
@@ -231,8 +241,10 @@ Module SmoothingOptimizer
                         pred(CurrentIndex) = Theta3 * (y(i) / W1) + (1.0# - Theta3) * pred(CurrentIndex)
                         Zhat = W1
                         Ratio = W2
+                        If i = N Then Exit For
                         yk = y(i + 1) - (W1 + W2) * pred(NextIndex)
                     End If
+                    If fitted IsNot Nothing Then fitted(i + 1) = y(i + 1) - yk
                     Select Case Instructions
                         Case 1
                             SValue = SValue + yk * yk
@@ -246,6 +258,10 @@ Module SmoothingOptimizer
                             End If
                             SValue = SValue + Temp
                     End Select
+                Next i
+                For i = N + 1 To If(fitted Is Nothing, 0, UBound(fitted))
+                    CurrentIndex = ((i - 1) Mod Period) + 1
+                    fitted(i) = If(Model = 0, W1 + (i - N) * W2 + pred(CurrentIndex), (W1 + (i - N) * W2) * pred(CurrentIndex))
                 Next i
         End Select
         ComputeSmoothingError = SValue / N

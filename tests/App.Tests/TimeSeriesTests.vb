@@ -58,6 +58,100 @@ Public Class TimeSeriesTests
     End Sub
 
     ''' <summary>
+    ''' Four years of quarters: centred moving averages of four, seasonal indices (mean ratios
+    ''' scaled to average 1) 0.880002, 1.136033, 0.700578, 1.283386; the line of the adjusted data
+    ''' 13.053003 + 0.438370 t; the forecasts of the next year (line times index) 18.044712 and
+    ''' 28.004007; mean squared error 0.016220.
+    ''' </summary>
+    <Fact>
+    Public Sub Decomposition()
+        Dim report = MultivariateTests.RunFromNavigator(Column(Seasonal), Function(n) n.P_038_TSDecomp_3, 38,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Combobox1(5).Text = "4"
+                p.Combobox1(6).Text = "1"
+                p.Combobox1(7).Text = "2001"
+                p.Combobox1(8).Text = "4"
+                For k As Integer = 74 To 79
+                    p.Textbox1(k).Text = ""
+                Next
+            End Sub)
+        ReportRun.AssertShows(report, 0.880002, 0.000001)
+        ReportRun.AssertShows(report, 1.283386, 0.000001)
+        ReportRun.AssertShows(report, 13.053003, 0.00001)
+        ReportRun.AssertShows(report, 0.43837, 0.000001)
+        ReportRun.AssertShows(report, 18.044712, 0.00001)
+        ReportRun.AssertShows(report, 28.004007, 0.00001)
+        ReportRun.AssertShows(report, 0.01622, 0.000001)
+    End Sub
+
+    ''' <summary>
+    ''' Simple smoothing of the twelve values from the level 12.1: the constant minimising the mean
+    ''' squared one-step error (golden-section search in Python) 0.310969, that error 3.631969,
+    ''' the forecast past the data 14.645968.
+    ''' </summary>
+    <Fact>
+    Public Sub SimpleExponentialSmoothing()
+        Dim report = MultivariateTests.RunFromNavigator(Column(Twelve), Function(n) n.P_039_TSESH_2, 39,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Combobox1(11).Text = "2"
+                p.Textbox1(19).Text = ""
+                p.Textbox1(20).Text = ""
+            End Sub)
+        ReportRun.AssertShows(report, 0.310969, 0.000005)
+        ReportRun.AssertShows(report, 3.631969, 0.000001)
+        ReportRun.AssertShows(report, 14.645968, 0.00001)
+    End Sub
+
+    ''' <summary>
+    ''' Holt's smoothing of the sixteen quarters, started as SmoothingOptimizer starts it (a pass
+    ''' backwards from the end): the constants minimising the mean squared one-step error (a grid
+    ''' and a pattern search in Python) alpha 0.244197, beta 0.397586; the 15 errors' mean square
+    ''' 22.402802; the forecasts one and three steps past the data 21.407777 and 23.028964.
+    ''' </summary>
+    <Fact>
+    Public Sub HoltSmoothing()
+        Dim report = MultivariateTests.RunFromNavigator(Column(Seasonal), Function(n) n.P_040_TSEST_2, 40,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Combobox1(11).Text = "3"
+                p.Textbox1(19).Text = ""
+                p.Textbox1(20).Text = ""
+            End Sub)
+        ReportRun.AssertShows(report, 0.244197, 0.00001)
+        ReportRun.AssertShows(report, 0.397586, 0.00001)
+        ReportRun.AssertShows(report, 22.402802, 0.00002)
+        ReportRun.AssertShows(report, 21.407777, 0.0001)
+        ReportRun.AssertShows(report, 23.028964, 0.0001)
+    End Sub
+
+    ''' <summary>
+    ''' Winters' multiplicative smoothing of the sixteen quarters, the starting level, trend and
+    ''' factors from the first and last year (as InitializeSeasonalTerms takes them): the least mean
+    ''' squared one-step error (a grid and a pattern search in Python) 0.030184, near alpha 0.2466,
+    ''' beta 0.0120, gamma 0; the next year's forecasts 18.083252, 23.697517, 14.996788, 28.023041.
+    ''' </summary>
+    <Fact>
+    Public Sub WintersSmoothing()
+        Dim report = MultivariateTests.RunFromNavigator(Column(Seasonal), Function(n) n.P_041_TSESTS_2, 41,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Combobox1(3).Text = "4"
+                p.Combobox1(5).Text = "1"
+                p.Combobox1(6).Text = "2001"
+                p.Combobox1(11).Text = "4"
+                p.Textbox1(19).Text = ""
+                p.Textbox1(20).Text = ""
+            End Sub)
+        ReportRun.AssertShows(report, 0.030184, 0.000001)
+        ReportRun.AssertShows(report, 18.083252, 0.0001)
+        ReportRun.AssertShows(report, 23.697517, 0.0001)
+        ReportRun.AssertShows(report, 14.996788, 0.0001)
+        ReportRun.AssertShows(report, 28.023041, 0.0001)
+    End Sub
+
+    ''' <summary>
     ''' The twelve values about their mean: periodogram |sum x(t) exp(-2 pi i t j / 12)|^2 / 12 at
     ''' j = 1 and 5: 3.016859 and 7.436475; its mean over three neighbours (two at the ends) at j = 1
     ''' and 6: 1.983846 and 4.524904.
