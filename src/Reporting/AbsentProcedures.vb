@@ -117,13 +117,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 36.</summary>
-    Friend NotInheritable Class ForecastReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ForecastReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 47.</summary>
     Friend NotInheritable Class ReportBuilder30
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

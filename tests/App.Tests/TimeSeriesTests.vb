@@ -39,6 +39,35 @@ Public Class TimeSeriesTests
     End Sub
 
     ''' <summary>
+    ''' The twenty values of ArimaTests, AR and MA orders up to 1: Burg's AR(1) with back-forecast
+    ''' residuals leaves the sum of squares 10.720638 (AIC -10.471232), below MA(1) 10.928596
+    ''' (-10.086989) and ARMA(1, 1) 10.431954 (-9.017173), so the ARIMA fit takes AR(1) about the
+    ''' mean: phi 0.513509, the forecast of t = 21 12.540266 with limits 11.041062 and 14.039469.
+    ''' </summary>
+    <Fact>
+    Public Sub AutomaticArma()
+        Dim values() As String = {"10.2", "11.5", "10.8", "12.1", "11.9", "12.7", "11.4", "10.9", "11.8", "12.5", "13.1", "12.2", "11.6", "12.9", "13.4", "12.8", "12.0", "11.7", "12.6", "13.0"}
+        Dim report = MultivariateTests.RunFromNavigator(Column(values), Function(n) n.P_036_AutoARMA_2, 36,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Combobox1(5).Text = "1"
+                p.Combobox1(6).Text = "1"
+                p.Combobox1(18).Text = "5"
+                p.Combobox1(19).Text = "0.05"
+                For k As Integer = 74 To 77
+                    p.Textbox1(k).Text = ""
+                Next
+            End Sub)
+        ReportRun.AssertShows(report, 10.720638, 0.00001)
+        ReportRun.AssertShows(report, -10.471232, 0.00001)
+        ReportRun.AssertShows(report, 10.928596, 0.00001)
+        ReportRun.AssertShows(report, 0.513509, 0.0001)
+        ReportRun.AssertShows(report, 12.540266, 0.0001)
+        ReportRun.AssertShows(report, 11.041062, 0.0001)
+        ReportRun.AssertShows(report, 14.039469, 0.0001)
+    End Sub
+
+    ''' <summary>
     ''' Two series of twelve: at lag k the sum of (x(t) - mean x)(y(t + k) - mean y) / 12 over the
     ''' standard deviations (divisor 12): 0.968829 at 0, -0.414796 at 1, 0.395643 at -2.
     ''' </summary>
