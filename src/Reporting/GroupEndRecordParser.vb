@@ -35,9 +35,9 @@ Namespace Reporting
                         lines(166) = .BuildCheckBox("Validation classification table", 0, 0, 0, "", 0, 0)
                     End With
                 Case 391
-                    Throw New NotImplementedException("layout 391 (GroupEndRecordParser) is not in this build")
+                    PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonErrorBarPlot1_67, False, True, text, count, lines, calculator)
                 Case 392
-                    Throw New NotImplementedException("layout 392 (GroupEndRecordParser) is not in this build")
+                    PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonErrorBarPlot2_68, True, True, text, count, lines, calculator)
                 Case 395
                     text = "Variables"
                     count = 109

@@ -24,7 +24,13 @@ Namespace Reporting
                         lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                     End With
                 Case 333
-                    Throw New NotImplementedException("layout 333 (LayoutRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 4
+                    ReDim lines(count)
+                    calculator.Push(130, 110)
+                    lines(1) = calculator.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400)
+                    lines(2) = calculator.BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Lags", "1", 0, 1, 60)
+                    lines(3) = calculator.ScatterPlotCommand(FENBEFEN.Enums._PlotSubType.LagPlot, 4, lines)
                 Case 334
                     text = "Variables"
                     count = 50
