@@ -20,18 +20,14 @@ Friend NotInheritable Class ChartBuilder3
     Private Rulers() As ReportTypes.RulerType
 
     Friend Sub BuildChart(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-        Dim count As Integer
-        Dim variables() As Factors.FactorType = Nothing
+        Dim name As String = Nothing
         Dim y() As Double = Nothing
         Dim plots() As String = Nothing
         On Error GoTo Failed
 
         ValueTools.LoadLabels(procedureId, Labels)
-        CellWriter.ReadVariables(CStr(cells(1).Values(0)), 0, 0, count, variables)
-        If count < 1 Then
-            MsgBox(StringTable.GetString(1119044))
-            Exit Sub
-        End If
+        Dim n As Integer = SeriesSteps.ReadPanelSeries(cells, 16, name, y)
+        If n < 0 Then Exit Sub
         Dim useLog As Boolean = CInt(cells(2).Values(0)) = 1
         Dim horizon As Integer = Math.Max(0, CInt(MathHelper.ReadDouble(CStr(cells(8).Values(0)))))
         Dim season As Integer = CInt(MathHelper.ReadDouble(CStr(cells(5).Values(0))))
@@ -41,13 +37,8 @@ Friend NotInheritable Class ChartBuilder3
             MsgBox("Enter a season length of 2 or more.")
             Exit Sub
         End If
+        If SeriesSteps.TooShort(n, 2 * season) Then Exit Sub
         Dim precision As Integer = CInt(cells(17).Values(0))
-        Dim name As String = ColumnWriter.FormatFactor(variables(1), CInt(cells(16).Values(0)), 0)
-        Dim n As Integer = SeriesSteps.ReadSeries(variables(1).Var.VarNo, useLog, CInt(cells(30).Values(0)), y)
-        If n < 2 * season Then
-            MsgBox(StringTable.GetString(822747))
-            Exit Sub
-        End If
 
         Dim total As Integer = n + horizon
         Dim half As Integer = season \ 2

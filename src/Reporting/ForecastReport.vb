@@ -18,23 +18,14 @@ Friend NotInheritable Class ForecastReport
     Private Rulers() As ReportTypes.RulerType
 
     Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-        Dim count As Integer
-        Dim variables() As Factors.FactorType = Nothing
+        Dim name As String = Nothing
         Dim x() As Double = Nothing
         On Error GoTo Failed
 
-        CellWriter.ReadVariables(CStr(cells(1).Values(0)), 0, 0, count, variables)
-        If count < 1 Then
-            MsgBox(StringTable.GetString(1119044))
-            Exit Sub
-        End If
-        Dim rows As Integer = SeriesSteps.ReadSeries(variables(1).Var.VarNo, CInt(cells(2).Values(0)) = 1, CInt(cells(30).Values(0)), x)
+        Dim rows As Integer = SeriesSteps.ReadPanelSeries(cells, 49, name, x)
+        If rows < 0 Then Exit Sub
         Dim n As Integer = SeriesSteps.Adjust(x, rows, CInt(cells(3).Values(0)) = 1, CInt(cells(4).Values(0)) = 1, 0, 0, 0)
-        ' The ARIMA report's message for a series shorter than 5.
-        If n < 5 Then
-            MsgBox(StringTable.GetString(822747))
-            Exit Sub
-        End If
+        If SeriesSteps.TooShort(n) Then Exit Sub
         Dim largestP As Integer = Math.Max(0, CInt(MathHelper.ReadDouble(CStr(cells(5).Values(0)))))
         Dim largestQ As Integer = Math.Max(0, CInt(MathHelper.ReadDouble(CStr(cells(6).Values(0)))))
         Dim sums(largestP, largestQ), best As Double
@@ -71,7 +62,7 @@ Friend NotInheritable Class ForecastReport
         ReportPrinter.InitializeRuler(HeData.TitleRuler)
         ReportPrinter.SetStandardRulers(Rulers, 12)
         ProcedureSteps.NextPage(2, HeData)
-        ProcedureSteps.WriteTitle("Orders searched", ColumnWriter.FormatFactor(variables(1), CInt(cells(49).Values(0)), 0), "", HeData, Rulers)
+        ProcedureSteps.WriteTitle("Orders searched", name, "", HeData, Rulers)
         ProcedureSteps.WriteHeading(New Object() {"AR order", "MA order", "Sum of squares", "AIC", "BIC", "Chosen"}, HeData)
         For p As Integer = 0 To largestP
             For q As Integer = 0 To largestQ

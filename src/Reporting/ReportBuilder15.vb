@@ -36,10 +36,7 @@ Friend NotInheritable Class ReportBuilder15
         Dim nameY As String = ColumnWriter.FormatFactor(second(1), names, 0)
         Dim fill As Integer = CInt(cells(30).Values(0))
         Dim n As Integer = Math.Min(SeriesSteps.ReadSeries(first(1).Var.VarNo, False, fill, x), SeriesSteps.ReadSeries(second(1).Var.VarNo, False, fill, y))
-        If n < 5 Then
-            MsgBox(StringTable.GetString(822747))
-            Exit Sub
-        End If
+        If SeriesSteps.TooShort(n) Then Exit Sub
         Dim lags As Integer = SeriesSteps.LagCount(cells(12).Values(0), n)
         Dim meanX As Double = 0, meanY As Double = 0, sxx As Double = 0, syy As Double = 0
         For t As Integer = 1 To n

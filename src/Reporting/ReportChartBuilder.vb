@@ -70,11 +70,7 @@ Friend NotInheritable Class ReportChartBuilder
         For v As Integer = 1 To count
             Dim name As String = ColumnWriter.FormatFactor(variables(v), CInt(cells(16).Values(0)), 0)
             Dim n As Integer = SeriesSteps.ReadSeries(variables(v).Var.VarNo, useLog, CInt(cells(30).Values(0)), y)
-            ' The ARIMA report's message for a series shorter than 5.
-            If n < Math.Max(5, 2 * season) Then
-                MsgBox(StringTable.GetString(822747))
-                Exit For
-            End If
+            If SeriesSteps.TooShort(n, Math.Max(5, 2 * season)) Then Exit For
             If search <> 0 Then
                 Dim value As Double
                 Dim iterations As Integer

@@ -16,8 +16,7 @@ Friend NotInheritable Class RulerLayout
     Private Rulers() As ReportTypes.RulerType
 
     Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-        Dim count As Integer
-        Dim variables() As Factors.FactorType = Nothing
+        Dim name As String = Nothing
         Dim x() As Double = Nothing
         Dim r() As Double = Nothing
         Dim partials() As Double = Nothing
@@ -25,22 +24,13 @@ Friend NotInheritable Class RulerLayout
         On Error GoTo Failed
 
         ValueTools.LoadLabels(procedureId, Labels)
-        CellWriter.ReadVariables(CStr(cells(1).Values(0)), 0, 0, count, variables)
-        If count < 1 Then
-            MsgBox(StringTable.GetString(1119044))
-            Exit Sub
-        End If
+        Dim rows As Integer = SeriesSteps.ReadPanelSeries(cells, 19, name, x)
+        If rows < 0 Then Exit Sub
         Dim useLog As Boolean = CInt(cells(2).Values(0)) = 1
         Dim precision As Integer = CInt(cells(20).Values(0))
-        Dim name As String = ColumnWriter.FormatFactor(variables(1), CInt(cells(19).Values(0)), 0)
-        Dim rows As Integer = SeriesSteps.ReadSeries(variables(1).Var.VarNo, useLog, CInt(cells(30).Values(0)), x)
         Dim data() As Double = CType(x.Clone(), Double())
         Dim n As Integer = SeriesSteps.Adjust(x, rows, CInt(cells(3).Values(0)) = 1, CInt(cells(4).Values(0)) = 1, CInt(cells(5).Values(0)), CInt(cells(6).Values(0)), CInt(MathHelper.ReadDouble(CStr(cells(7).Values(0)))))
-        ' The ARIMA report's message for a series shorter than 5.
-        If n < 5 Then
-            MsgBox(StringTable.GetString(822747))
-            Exit Sub
-        End If
+        If SeriesSteps.TooShort(n) Then Exit Sub
         Dim lags As Integer = SeriesSteps.LagCount(cells(12).Values(0), n)
         Dim partialLags As Integer = SeriesSteps.LagCount(cells(13).Values(0), n)
         Dim most As Integer = Math.Max(lags, partialLags)

@@ -52,6 +52,30 @@ Module SeriesSteps
     End Function
 
     ''' <summary>
+    ''' The series of the variable in a panel's cell 1, named as the names list of cell names asks,
+    ''' read with the logs of cell 2 and the missing values of cell 30 into x(1..rows); returns rows,
+    ''' or -1 after the program's message when the cell names no variable.
+    ''' </summary>
+    Function ReadPanelSeries(ByRef cells() As ReportTypes.CellRecord, ByVal names As Integer, ByRef name As String, ByRef x() As Double) As Integer
+        Dim count As Integer
+        Dim variables() As Factors.FactorType = Nothing
+        CellWriter.ReadVariables(CStr(cells(1).Values(0)), 0, 0, count, variables)
+        If count < 1 Then
+            MsgBox(StringTable.GetString(1119044))
+            Return -1
+        End If
+        name = ColumnWriter.FormatFactor(variables(1), CInt(cells(names).Values(0)), 0)
+        Return ReadSeries(variables(1).Var.VarNo, CInt(cells(2).Values(0)) = 1, CInt(cells(30).Values(0)), x)
+    End Function
+
+    ''' <summary>True, after the ARIMA report's message for a short series, when n is below least.</summary>
+    Function TooShort(ByVal n As Integer, Optional ByVal least As Integer = 5) As Boolean
+        If n >= least Then Return False
+        MsgBox(StringTable.GetString(822747))
+        Return True
+    End Function
+
+    ''' <summary>
     ''' Differences x(1..n) d times at lag 1 and then seasonalD times at lag season (each shortens
     ''' it by its lag), then removes its least-squares line on time when removeTrend is set, else
     ''' its mean when removeMean is set. Returns the new length (below 1 when the differences use
