@@ -117,10 +117,10 @@ Friend NotInheritable Class ChartBuilder3
 
         Dim plotCount As Integer = 0
         If CInt(cells(14).Values(0)) <> 0 Then
-            SeriesSteps.AddPlot({SeriesSteps.Line(name, times, y, 1, n), SeriesSteps.Line("Forecast", times, fitted, 1, total)}, name & " and forecasts", "Time", name, 24, cells, panel, plotCount, plots)
+            SeriesSteps.AddPlot({SeriesSteps.PlotLine(name, times, y, 1, n), SeriesSteps.PlotLine("Forecast", times, fitted, 1, total)}, name & " and forecasts", "Time", name, 24, cells, panel, plotCount, plots)
         End If
         If CInt(cells(15).Values(0)) <> 0 Then
-            SeriesSteps.AddPlot({SeriesSteps.Line(name, times, residuals, 1, n)}, "Residuals of " & name, "Time", "Residual", 28, cells, panel, plotCount, plots)
+            SeriesSteps.AddPlot({SeriesSteps.PlotLine(name, times, residuals, 1, n)}, "Residuals of " & name, "Time", "Residual", 28, cells, panel, plotCount, plots)
         End If
         SeriesSteps.WritePlots(plotCount, plots, "Plots", HeData, Rulers)
         SeriesSteps.StoreColumn(cells(74).Values(0), name & "_Forecast", fitted, 1, total)

@@ -75,13 +75,13 @@ Friend NotInheritable Class PerformanceReport
             For t As Integer = 1 To rows
                 If useLog Then data(t) = 10 ^ data(t)
             Next t
-            SeriesSteps.AddPlot({SeriesSteps.Line(name, SeriesSteps.TimeIndex(rows, 0, 0, 0), data, 1, rows)}, name, "Time", name, 24, cells, panel, plotCount, plots)
+            SeriesSteps.AddPlot({SeriesSteps.PlotLine(name, SeriesSteps.TimeIndex(rows, 0, 0, 0), data, 1, rows)}, name, "Time", name, 24, cells, panel, plotCount, plots)
         End If
         If CInt(cells(14).Values(0)) <> 0 Then
-            SeriesSteps.AddPlot({SeriesSteps.Line(name, frequency, periodogram, 1, frequencies)}, "Periodogram of " & name, "Frequency", "Periodogram", 28, cells, panel, plotCount, plots)
+            SeriesSteps.AddPlot({SeriesSteps.PlotLine(name, frequency, periodogram, 1, frequencies)}, "Periodogram of " & name, "Frequency", "Periodogram", 28, cells, panel, plotCount, plots)
         End If
         If CInt(cells(15).Values(0)) <> 0 Then
-            SeriesSteps.AddPlot({SeriesSteps.Line(name, frequency, spectrum, 1, frequencies)}, "Spectrum of " & name, "Frequency", "Spectrum", 28, cells, panel, plotCount, plots)
+            SeriesSteps.AddPlot({SeriesSteps.PlotLine(name, frequency, spectrum, 1, frequencies)}, "Spectrum of " & name, "Frequency", "Spectrum", 28, cells, panel, plotCount, plots)
         End If
         SeriesSteps.WritePlots(plotCount, plots, "Plots", HeData, Rulers)
         ReportPrinter.WriteSectionBreaks(HeData)

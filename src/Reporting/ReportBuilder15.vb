@@ -74,11 +74,11 @@ Friend NotInheritable Class ReportBuilder15
 
         Dim plotCount As Integer = 0
         If CInt(cells(16).Values(0)) <> 0 Then
-            SeriesSteps.AddPlot({SeriesSteps.Line(nameY, lagAxis, r, 1, 2 * lags + 1)}, "Cross-correlations of " & nameX & " and " & nameY, "Lag", "Cross-correlation", 24, cells, panel, plotCount, plots)
+            SeriesSteps.AddPlot({SeriesSteps.PlotLine(nameY, lagAxis, r, 1, 2 * lags + 1)}, "Cross-correlations of " & nameX & " and " & nameY, "Lag", "Cross-correlation", 24, cells, panel, plotCount, plots)
         End If
         If CInt(cells(14).Values(0)) <> 0 Then
             Dim times() As Double = SeriesSteps.TimeIndex(n, 0, 0, 0)
-            SeriesSteps.AddPlot({SeriesSteps.Line(nameX, times, x, 1, n), SeriesSteps.Line(nameY, times, y, 1, n)}, nameX & ", " & nameY, "Time", "", 28, cells, panel, plotCount, plots)
+            SeriesSteps.AddPlot({SeriesSteps.PlotLine(nameX, times, x, 1, n), SeriesSteps.PlotLine(nameY, times, y, 1, n)}, nameX & ", " & nameY, "Time", "", 28, cells, panel, plotCount, plots)
         End If
         SeriesSteps.WritePlots(plotCount, plots, "Plots", HeData, Rulers)
         SeriesSteps.StoreColumn(cells(43).Values(0), nameX & "_" & nameY & "_CCF", r, 1, 2 * lags + 1)

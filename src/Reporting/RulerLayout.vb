@@ -67,16 +67,16 @@ Friend NotInheritable Class RulerLayout
             lagAxis(k) = k
         Next k
         If CInt(cells(16).Values(0)) <> 0 Then
-            SeriesSteps.AddPlot({SeriesSteps.Line(name, lagAxis, r, 1, lags)}, "Autocorrelations of " & name, "Lag", "Autocorrelation", 24, cells, panel, plotCount, plots)
+            SeriesSteps.AddPlot({SeriesSteps.PlotLine(name, lagAxis, r, 1, lags)}, "Autocorrelations of " & name, "Lag", "Autocorrelation", 24, cells, panel, plotCount, plots)
         End If
         If CInt(cells(18).Values(0)) <> 0 Then
-            SeriesSteps.AddPlot({SeriesSteps.Line(name, lagAxis, partials, 1, partialLags)}, "Partial autocorrelations of " & name, "Lag", "Partial autocorrelation", 24, cells, panel, plotCount, plots)
+            SeriesSteps.AddPlot({SeriesSteps.PlotLine(name, lagAxis, partials, 1, partialLags)}, "Partial autocorrelations of " & name, "Lag", "Partial autocorrelation", 24, cells, panel, plotCount, plots)
         End If
         If CInt(cells(14).Values(0)) <> 0 Then
             For t As Integer = 1 To rows
                 If useLog Then data(t) = 10 ^ data(t)
             Next t
-            SeriesSteps.AddPlot({SeriesSteps.Line(name, SeriesSteps.TimeIndex(rows, 0, 0, 0), data, 1, rows)}, name, "Time", name, 28, cells, panel, plotCount, plots)
+            SeriesSteps.AddPlot({SeriesSteps.PlotLine(name, SeriesSteps.TimeIndex(rows, 0, 0, 0), data, 1, rows)}, name, "Time", name, 28, cells, panel, plotCount, plots)
         End If
         SeriesSteps.WritePlots(plotCount, plots, "Plots", HeData, Rulers)
         SeriesSteps.StoreColumn(cells(43).Values(0), name & "_ACF", r, 1, lags)

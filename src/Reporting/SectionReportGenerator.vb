@@ -93,10 +93,10 @@ Friend NotInheritable Class SectionReportGenerator
 
         Dim plotCount As Integer = 0
         If CInt(cells(9).Values(0)) <> 0 Then
-            SeriesSteps.AddPlot({SeriesSteps.Line("Autocorrelation", lagAxis, r, 1, lags), SeriesSteps.Line("Partial autocorrelation", lagAxis, partials, 1, lags)}, "Autocorrelations", "Lag", "Correlation", 54, cells, panel, plotCount, plots)
+            SeriesSteps.AddPlot({SeriesSteps.PlotLine("Autocorrelation", lagAxis, r, 1, lags), SeriesSteps.PlotLine("Partial autocorrelation", lagAxis, partials, 1, lags)}, "Autocorrelations", "Lag", "Correlation", 54, cells, panel, plotCount, plots)
         End If
         If CInt(cells(10).Values(0)) <> 0 Then
-            SeriesSteps.AddPlot({SeriesSteps.Line("Spectrum", frequency, spectrum, 0, frequencies)}, "Spectrum", "Frequency", "Spectrum", 58, cells, panel, plotCount, plots)
+            SeriesSteps.AddPlot({SeriesSteps.PlotLine("Spectrum", frequency, spectrum, 0, frequencies)}, "Spectrum", "Frequency", "Spectrum", 58, cells, panel, plotCount, plots)
         End If
         Dim length As Integer = CInt(MathHelper.ReadDouble(CStr(cells(20).Values(0))))
         If length > 0 Then
@@ -114,7 +114,7 @@ Friend NotInheritable Class SectionReportGenerator
                 Next k
             Next t
             If CInt(cells(8).Values(0)) <> 0 Then
-                SeriesSteps.AddPlot({SeriesSteps.Line("Series", SeriesSteps.TimeIndex(length + 200, 0, 0, -199), x, 201, length + 200)}, "Series drawn from the model", "Time", "Series", 24, cells, panel, plotCount, plots)
+                SeriesSteps.AddPlot({SeriesSteps.PlotLine("Series", SeriesSteps.TimeIndex(length + 200, 0, 0, -199), x, 201, length + 200)}, "Series drawn from the model", "Time", "Series", 24, cells, panel, plotCount, plots)
             End If
             SeriesSteps.StoreColumn(cells(18).Values(0), "ARMA_Series", x, 201, length + 200)
         End If

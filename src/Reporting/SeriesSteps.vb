@@ -163,7 +163,7 @@ Module SeriesSteps
     End Function
 
     ''' <summary>A line of points (x(k), y(k)), k = first..last, missing values left out.</summary>
-    Function Line(ByVal label As String, ByVal x() As Double, ByVal y() As Double, ByVal first As Integer, ByVal last As Integer) As ScatterPlots.LinePlotDataType
+    Function PlotLine(ByVal label As String, ByVal x() As Double, ByVal y() As Double, ByVal first As Integer, ByVal last As Integer) As ScatterPlots.LinePlotDataType
         Dim result As ScatterPlots.LinePlotDataType
         result.Label = label
         For k As Integer = first To last
