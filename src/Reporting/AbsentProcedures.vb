@@ -82,69 +82,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 35.</summary>
-    Friend NotInheritable Class RulerLayout
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (RulerLayout) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 36.</summary>
-    Friend NotInheritable Class ForecastReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ForecastReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 37.</summary>
-    Friend NotInheritable Class ReportBuilder15
-        Friend Sub LoadChartInputs(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder15) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 38.</summary>
-    Friend NotInheritable Class ChartBuilder3
-        Friend Sub BuildChart(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ChartBuilder3) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 39.</summary>
-    Friend NotInheritable Class ReportChartBuilder
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportChartBuilder) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 40.</summary>
-    Friend NotInheritable Class PlotReport2
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (PlotReport2) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 41.</summary>
-    Friend NotInheritable Class PlotReport3
-        Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (PlotReport3) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 42.</summary>
-    Friend NotInheritable Class PerformanceReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (PerformanceReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 43.</summary>
-    Friend NotInheritable Class SectionReportGenerator
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (SectionReportGenerator) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 54.</summary>
     Friend NotInheritable Class PlotReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
