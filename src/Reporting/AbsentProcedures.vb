@@ -25,13 +25,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 6.</summary>
-    Friend NotInheritable Class DendrogramBuilder
-        Friend Sub BuildClusterPlot(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (DendrogramBuilder) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 7.</summary>
     Friend NotInheritable Class ClusterAnalysis
         Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

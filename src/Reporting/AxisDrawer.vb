@@ -1,4 +1,5 @@
 Imports System.Drawing.Drawing2D
+Imports System.Drawing.Imaging
 
 Namespace Reporting
 ''' <summary>
@@ -451,8 +452,20 @@ Module AxisDrawer
         End If
     End Sub
 
+    ''' <summary>
+    ''' Saves a finished picture as the enhanced metafile the report reads (AxisUtil.CreateMetafile,
+    ''' a blank picture where the platform records none); sizeFlag 1 halves it.
+    ''' </summary>
     Sub SaveMetaFile(ByVal imageHandle As Integer, ByVal fileName As String, ByVal sizeFlag As Integer)
-        SaveImage(imageHandle, fileName, sizeFlag)
+        Dim picture As Bitmap = HandleOf(Of Bitmap)(imageHandle)
+        If picture Is Nothing Then Exit Sub
+        Dim divisor As Integer = If(sizeFlag = 1, 2, 1)
+        Using recorded As Metafile = AxisUtil.CreateMetafile(fileName)
+            If recorded Is Nothing Then Exit Sub
+            Using g As Graphics = Graphics.FromImage(recorded)
+                g.DrawImage(picture, 0, 0, picture.Width \ divisor, picture.Height \ divisor)
+            End Using
+        End Using
     End Sub
 
     ''' <summary>Frees a finished picture.</summary>

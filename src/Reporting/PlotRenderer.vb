@@ -346,6 +346,7 @@ Module PlotRenderer
         Next GroupNum
         AxisDrawer.SetSymbols(ScatterArray(1), sSymbols)
         ' X is clamped so the axis ends at height zero, where the leaves sit.
+        IndexHelper.ScaleAxis(XMaxVal, XMinVal, ScatterArray(1).PD.XMin, ScatterArray(1).PD.XMax, 0)
         If ScatterArray(1).PD.XMax > 0 Then
             ScatterArray(1).PD.XMax = 0
         End If
@@ -395,12 +396,14 @@ Module PlotRenderer
                     LinePtr(1).Y0 = YLow
                     LinePtr(1).X1 = NodeX
                     LinePtr(1).Y1 = YLow
+                    PlotMath.DrawConnectLines(ScatterArray(1).ConnLine, LinePtr, 1, ScatterArray(1), sSymbols)
                 End If
                 If HighPt <= ClusFrmPtr.XStop Then
                     LinePtr(1).X0 = NodeX
                     LinePtr(1).Y0 = YHigh
                     LinePtr(1).X1 = HighX
                     LinePtr(1).Y1 = YHigh
+                    PlotMath.DrawConnectLines(ScatterArray(1).ConnLine, LinePtr, 1, ScatterArray(1), sSymbols)
                 End If
                 ' A merge that reaches past the window has its vertical span clamped to the axis
                 ' edge at that end.
@@ -418,6 +421,7 @@ Module PlotRenderer
                 LinePtr(1).Y0 = YLow
                 LinePtr(1).X1 = NodeX
                 LinePtr(1).Y1 = YHigh
+                PlotMath.DrawConnectLines(ScatterArray(1).ConnLine, LinePtr, 1, ScatterArray(1), sSymbols)
             End If
         Next i
         ' LowPt and HighPt still hold the last merge, which is the root. Its stub runs from
@@ -431,6 +435,7 @@ Module PlotRenderer
             LinePtr(1).Y0 = YLow
             LinePtr(1).X1 = LowX
             LinePtr(1).Y1 = YLow
+            PlotMath.DrawConnectLines(ScatterArray(1).ConnLine, LinePtr, 1, ScatterArray(1), sSymbols)
         End If
         ProgressReporter.DoEvents2()
         For i = ClusFrmPtr.XStart To ClusFrmPtr.XStop

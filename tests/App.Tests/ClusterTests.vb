@@ -1,0 +1,31 @@
+Imports Reporting
+
+''' <summary>
+''' The cluster procedures run as a user runs them: data typed into the sheet, the panel opened
+''' from the navigator's menu item, its fields set, Run with the panel's plots on, and the report
+''' read back against values worked by hand.
+''' </summary>
+Public Class ClusterTests
+
+    ''' <summary>
+    ''' Group average linkage of 1, 2, 4, 8, 9 (one variable, not scaled): rows 1 and 2 join at 1,
+    ''' rows 4 and 5 at 1, row 3 joins the first pair at (3 + 2) / 2 = 2.5, and the two clusters
+    ''' join at (2 x 7 + 4.5) / 3 = 6.1667; the cophenetic correlation is 0.9013 (Pearson's r of
+    ''' the ten distances with 1, 2.5, 6.1667 ... by hand).
+    ''' </summary>
+    <Fact>
+    Public Sub HierarchicalClusteringGroupAverage()
+        Dim rows()() As String = {({"1"}), ({"2"}), ({"4"}), ({"8"}), ({"9"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_006_HCluster_1, 6,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Checkbox1(5).CheckState = CheckState.Unchecked
+                p.Combobox1(6).Text = "2"
+            End Sub)
+        ReportRun.AssertShows(report, 2.5, 0.00005)
+        ReportRun.AssertShows(report, 6.1667, 0.00005)
+        ReportRun.AssertShows(report, 0.9013, 0.00005)
+        Assert.Contains("Dendrogram", report)
+    End Sub
+
+End Class
