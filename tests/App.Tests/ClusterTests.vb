@@ -28,4 +28,24 @@ Public Class ClusterTests
         Assert.Contains("Dendrogram", report)
     End Sub
 
+    ''' <summary>
+    ''' Two medoids of 1, 2, 3, 10, 11, 13 (not scaled): 2 and 11, distance to them 2 + 3 = 5,
+    ''' pairs within the clusters 4 + 6 = 10; row 1's silhouette is 1 - 1.5 / (31 / 3) = 0.854839
+    ''' and the average of the six (0.854839, 0.892857, 0.82, 0.75, 0.833333, 0.772727) 0.820626.
+    ''' </summary>
+    <Fact>
+    Public Sub MedoidPartitioningSilhouettes()
+        Dim rows()() As String = {({"1"}), ({"2"}), ({"3"}), ({"10"}), ({"11"}), ({"13"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_009_MCluster, 9,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Checkbox1(5).CheckState = CheckState.Unchecked
+                p.Combobox1(8).Text = "6"
+            End Sub)
+        Assert.Contains("5.000000", report)
+        Assert.Contains("10.000000", report)
+        ReportRun.AssertShows(report, 0.854839, 0.0000005)
+        ReportRun.AssertShows(report, 0.820626, 0.0000005)
+    End Sub
+
 End Class
