@@ -32,13 +32,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 8.</summary>
-    Friend NotInheritable Class ReportBuilder17
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder17) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 10.</summary>
     Friend NotInheritable Class SplineSolver
         Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

@@ -140,7 +140,22 @@ Namespace Reporting
                 Case 7
                     Throw New NotImplementedException("layout 7 (BasicRecordParser) is not in this build")
                 Case 8
-                    Throw New NotImplementedException("layout 8 (BasicRecordParser) is not in this build")
+                    ' K-means clustering: the cells ReportBuilder17 reads.
+                    text = "Variables"
+                    count = 8
+                    ReDim lines(count)
+                    With calculator
+                        .Push(200, 110)
+                        lines(1) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(2) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Row labels", "", 0, 200, 0, 0, "", 0, 0, 0)
+                        lines(3) = .BuildButton(_ButtonType.Combo_4, "Clusters", "3", 0, 0, 110, 0, 0, "", 0, 0, 0)
+                        lines(4) = .BuildButton(_ButtonType.Combo_4, "Maximum iterations", "20", 0, 0, 110, 0, 0, "", 0, 0, 0)
+                        lines(5) = .BuildCheckBox("Scale by standard deviation", 1, 0, 0, "", 0, 0)
+                        lines(8) = .BuildButton(_ButtonType.Combo_4, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0)
+                        .Push(150, 110)
+                        lines(6) = .BuildCheckBox("Cluster means", 1, 0, 0, "", 0, 0)
+                        lines(7) = .BuildCheckBox("Cluster membership", 1, 0, 0, "", 0, 0)
+                    End With
                 Case 9
                     ' Medoid partitioning: the cells ProportionTestReport reads.
                     text = "Variables"

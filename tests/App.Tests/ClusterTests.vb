@@ -48,4 +48,26 @@ Public Class ClusterTests
         ReportRun.AssertShows(report, 0.820626, 0.0000005)
     End Sub
 
+    ''' <summary>
+    ''' Two k-means clusters of 1, 2, 3, 10, 11, 13 (not scaled), started at 1 and 13: means 2 and
+    ''' 11.333333, within sums of squares 2 and 4.666667, total 137.333333, between 130.666667,
+    ''' 95.145631 percent between (by hand).
+    ''' </summary>
+    <Fact>
+    Public Sub KMeansSumsOfSquares()
+        Dim rows()() As String = {({"1"}), ({"2"}), ({"3"}), ({"10"}), ({"11"}), ({"13"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_008_KCluster, 8,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Checkbox1(5).CheckState = CheckState.Unchecked
+                p.Combobox1(3).Text = "2"
+                p.Combobox1(8).Text = "6"
+            End Sub)
+        ReportRun.AssertShows(report, 11.333333, 0.0000005)
+        ReportRun.AssertShows(report, 4.666667, 0.0000005)
+        ReportRun.AssertShows(report, 137.333333, 0.0000005)
+        ReportRun.AssertShows(report, 130.666667, 0.0000005)
+        ReportRun.AssertShows(report, 95.145631, 0.0000005)
+    End Sub
+
 End Class
