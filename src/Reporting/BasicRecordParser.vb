@@ -138,7 +138,24 @@ Namespace Reporting
                         lines(11) = .BuildButtonCommand(_ButtonType.ButtonDendrogram_83, 12, lines)
                     End With
                 Case 7
-                    Throw New NotImplementedException("layout 7 (BasicRecordParser) is not in this build")
+                    ' Fuzzy clustering: the cells ClusterAnalysis reads.
+                    text = "Variables"
+                    count = 10
+                    ReDim lines(count)
+                    With calculator
+                        .Push(200, 110)
+                        lines(1) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(2) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Row labels", "", 0, 200, 0, 0, "", 0, 0, 0)
+                        lines(3) = .BuildButton(_ButtonType.Combo_4, "Clusters", "2", 0, 0, 110, 0, 0, "", 0, 0, 0)
+                        lines(4) = .BuildButton(_ButtonType.Combo_4, "Fuzzifier", "2", 0, 0, 110, 0, 0, "", 0, 0, 0)
+                        lines(5) = .BuildButton(_ButtonType.Combo_4, "Maximum iterations", "100", 0, 0, 110, 0, 0, "", 0, 0, 0)
+                        lines(6) = .BuildButton(_ButtonType.Combo_4, "Tolerance", "0.000001", 0, 0, 110, 0, 0, "", 0, 0, 0)
+                        lines(7) = .BuildCheckBox("Scale by standard deviation", 1, 0, 0, "", 0, 0)
+                        lines(10) = .BuildButton(_ButtonType.Combo_4, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0)
+                        .Push(150, 110)
+                        lines(8) = .BuildCheckBox("Cluster centres", 1, 0, 0, "", 0, 0)
+                        lines(9) = .BuildCheckBox("Memberships", 1, 0, 0, "", 0, 0)
+                    End With
                 Case 8
                     ' K-means clustering: the cells ReportBuilder17 reads.
                     text = "Variables"

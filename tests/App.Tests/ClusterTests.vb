@@ -70,4 +70,28 @@ Public Class ClusterTests
         ReportRun.AssertShows(report, 95.145631, 0.0000005)
     End Sub
 
+    ''' <summary>
+    ''' Fuzzy c-means of 1, 2, 3, 10, 11, 13 (not scaled) in two clusters with fuzzifier 2, started
+    ''' at 1 and 13 and run to a change below 1E-12: centres 2.000584 and 11.331662, objective
+    ''' 6.532646, partition coefficient 0.975745, row 1's membership 0.990708 (the same updates
+    ''' iterated in an independent script).
+    ''' </summary>
+    <Fact>
+    Public Sub FuzzyClusteringMemberships()
+        Dim rows()() As String = {({"1"}), ({"2"}), ({"3"}), ({"10"}), ({"11"}), ({"13"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_007_FCluster, 7,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Checkbox1(7).CheckState = CheckState.Unchecked
+                p.Combobox1(5).Text = "500"
+                p.Combobox1(6).Text = "1E-12"
+                p.Combobox1(10).Text = "6"
+            End Sub)
+        ReportRun.AssertShows(report, 2.000584, 0.0000005)
+        ReportRun.AssertShows(report, 11.331662, 0.0000005)
+        ReportRun.AssertShows(report, 6.532646, 0.0000005)
+        ReportRun.AssertShows(report, 0.975745, 0.0000005)
+        ReportRun.AssertShows(report, 0.990708, 0.0000005)
+    End Sub
+
 End Class
