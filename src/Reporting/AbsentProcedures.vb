@@ -25,13 +25,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 10.</summary>
-    Friend NotInheritable Class SplineSolver
-        Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (SplineSolver) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 11.</summary>
     Friend NotInheritable Class PowerReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

@@ -191,7 +191,22 @@ Namespace Reporting
                         lines(7) = .BuildCheckBox("Cluster membership", 1, 0, 0, "", 0, 0)
                     End With
                 Case 10
-                    Throw New NotImplementedException("layout 10 (BasicRecordParser) is not in this build")
+                    ' Regression clustering: the cells SplineSolver reads.
+                    text = "Variables"
+                    count = 8
+                    ReDim lines(count)
+                    With calculator
+                        .Push(200, 110)
+                        lines(1) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Y variable", "", 0, 200, 0, 0, "", 0, 0, 0)
+                        lines(2) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "X variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(3) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Row labels", "", 0, 200, 0, 0, "", 0, 0, 0)
+                        lines(4) = .BuildButton(_ButtonType.Combo_4, "Clusters", "2", 0, 0, 110, 0, 0, "", 0, 0, 0)
+                        lines(5) = .BuildButton(_ButtonType.Combo_4, "Maximum iterations", "50", 0, 0, 110, 0, 0, "", 0, 0, 0)
+                        lines(8) = .BuildButton(_ButtonType.Combo_4, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0)
+                        .Push(150, 110)
+                        lines(6) = .BuildCheckBox("Cluster regressions", 1, 0, 0, "", 0, 0)
+                        lines(7) = .BuildCheckBox("Cluster membership", 1, 0, 0, "", 0, 0)
+                    End With
             End Select
         End Sub
     End Module

@@ -94,4 +94,24 @@ Public Class ClusterTests
         ReportRun.AssertShows(report, 0.990708, 0.0000005)
     End Sub
 
+    ''' <summary>
+    ''' Two regression clusters of Y on X: the rows (1, 1.1), (2, 1.9), (3, 3.2), (4, 3.8) fit
+    ''' Y = 0.15 + 0.94 X and (1, 11), (2, 12.2), (3, 12.9), (4, 14.1) fit Y = 10.05 + X, residual
+    ''' sums of squares 0.082 + 0.05 = 0.132 (by hand).
+    ''' </summary>
+    <Fact>
+    Public Sub RegressionClusteringLines()
+        Dim rows()() As String = {({"1", "1.1"}), ({"2", "1.9"}), ({"3", "3.2"}), ({"4", "3.8"}), ({"1", "11"}), ({"2", "12.2"}), ({"3", "12.9"}), ({"4", "14.1"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_010_RCluster, 10,
+            Sub(p)
+                p.Textbox1(1).Text = "2"
+                p.Textbox1(2).Text = "1"
+                p.Combobox1(8).Text = "6"
+            End Sub)
+        ReportRun.AssertShows(report, 0.94, 0.0000005)
+        ReportRun.AssertShows(report, 0.15, 0.0000005)
+        ReportRun.AssertShows(report, 10.05, 0.0000005)
+        ReportRun.AssertShows(report, 0.132, 0.0000005)
+    End Sub
+
 End Class
