@@ -313,13 +313,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 282.</summary>
-    Friend NotInheritable Class PieChartReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (PieChartReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 287.</summary>
     Friend NotInheritable Class ReportBuilder28
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

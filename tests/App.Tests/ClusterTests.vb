@@ -114,4 +114,22 @@ Public Class ClusterTests
         ReportRun.AssertShows(report, 0.132, 0.0000005)
     End Sub
 
+    ''' <summary>
+    ''' Clustered heat map of (1, 2), (2, 2), (8, 9), (9, 9) with the panel's group average and
+    ''' Euclidean lists: the pairs join at 1 and the two pairs at (sqrt 98 + sqrt 113 + sqrt 85 +
+    ''' sqrt 98) / 4 = 9.9122; the two variables, (1, 2, 8, 9) and (2, 2, 9, 9), at sqrt 2 = 1.4142.
+    ''' </summary>
+    <Fact>
+    Public Sub ClusteredHeatMapLinkages()
+        Dim rows()() As String = {({"1", "2"}), ({"2", "2"}), ({"8", "9"}), ({"9", "9"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_282_ClustHeapMap, 282,
+            Sub(p)
+                p.Textbox1(1).Text = "1 2"
+                p.Textbox1(7).Text = ""
+            End Sub)
+        ReportRun.AssertShows(report, 9.9122, 0.00005)
+        ReportRun.AssertShows(report, 1.4142, 0.00005)
+        Assert.Contains("Heat map", report)
+    End Sub
+
 End Class
