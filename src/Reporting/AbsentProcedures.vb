@@ -292,20 +292,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 202.</summary>
-    Friend NotInheritable Class DistanceReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (DistanceReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 203.</summary>
-    Friend NotInheritable Class QuasiLikelihoodReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (QuasiLikelihoodReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 260.</summary>
     Friend NotInheritable Class OrdinalRegressionReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -408,23 +394,6 @@ Namespace Reporting
     Partial Class BoxPlotDataBuilder
         Friend Sub BuildModel(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (BoxPlotDataBuilder) is not in this build")
-        End Sub
-    End Class
-
-    ' The mixed models' classes stay out of the build (StaysOut, see README): their model setup,
-    ' covariance parsing, search and report sections are not in the first commit.
-
-    ''' <summary>Procedure 201: the class stays out.</summary>
-    Friend NotInheritable Class LinkageBatchRunner
-        Friend Sub RunBatch(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (LinkageBatchRunner) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 288: the class stays out.</summary>
-    Friend NotInheritable Class LinkageRunner
-        Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (LinkageRunner) is not in this build")
         End Sub
     End Class
 

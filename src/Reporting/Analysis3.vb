@@ -307,6 +307,10 @@ Partial Module Analysis3
     <Serializable()> Structure MxM_PJType
         Dim BestLike As Double
         Dim BestPerm As Integer
+        ''' <summary>1 once the search's relative change in the likelihood is within the tolerance.</summary>
+        Dim Converged As Integer
+        ''' <summary>The steps the search has taken.</summary>
+        Dim Iterations As Integer
         Dim CurLike As Double
         Dim GradSum As Double
         Dim GradTol As Double

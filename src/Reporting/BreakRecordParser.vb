@@ -6,7 +6,23 @@ Namespace Reporting
         Public Sub Parse(ByRef recordType As Integer, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
             Select Case recordType
                 Case 203
-                    Throw New NotImplementedException("layout 203 (BreakRecordParser) is not in this build")
+                    ' Mixed models with random coefficients: the cells QuasiLikelihoodReport reads.
+                    text = "Variables"
+                    count = 169
+                    ReDim lines(count)
+                    With calculator
+                        .Push(200, 110)
+                        lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Response", "", 0, 200, 0, 0, "", 0, 0, 0)
+                        lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Subject", "", 0, 200, 0, 0, "", 0, 0, 0)
+                        lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Time", "", 0, 200, 0, 0, "", 0, 0, 0)
+                        lines(4) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group factor", "", 0, 200, 0, 0, "", 0, 0, 0)
+                        lines(5) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Method (0 maximum likelihood, 1 restricted)", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(6) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Maximum iterations", "50", 0, 0, 110, 0, 0, "", 0, 0, 0)
+                        lines(7) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Tolerance", "1E-08", 0, 0, 110, 0, 0, "", 0, 0, 0)
+                        lines(8) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0)
+                        ' The panel writes the model text of its variable rows here (PanelFrm.LoadValues).
+                        lines(168) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Model", "", 0, 0, 400, 0, 0, "", 0, 0, 0, 0)
+                    End With
             End Select
         End Sub
     End Module

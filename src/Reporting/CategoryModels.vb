@@ -300,6 +300,12 @@ Partial Module CategoryModels
 
     <Serializable()> Structure LinTestType : Implements ICloneable
         Dim Ls As LsLabelType
+        ''' <summary>A term's test of its fixed-effect columns: the columns, F, its degrees of freedom and probability.</summary>
+        Dim Columns() As Integer
+        Dim F As Double
+        Dim NumDF As Double
+        Dim DenDF As Double
+        Dim Prob As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
             Dim cloned As LinTestType = Me

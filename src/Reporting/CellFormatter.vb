@@ -19,9 +19,11 @@ Module CellFormatter
     ''' <summary>
     ''' The gradient of the log likelihood of permutation g in its parameters (Components(m).B,
     ''' m = 1 To Ni), by central differences. With mode above 0 the Hessian is taken too and Vc is
-    ''' the inverse of its negative, so Vc times the gradient is the Newton step; HessianSing is
-    ''' set and Vc is the identity when that matrix cannot be inverted. With mode 0 Vc is the
-    ''' identity (a steepest-ascent step). The parameters and likelihood are put back afterwards.
+    ''' its inverse, so the point less Vc times the gradient is the Newton step (as
+    ''' ModelEstimator.EstimateStep takes it) and -Vc the parameters' covariance; HessianSing is
+    ''' set and Vc is the negated identity when the negated Hessian is not positive definite. With
+    ''' mode 0 Vc is the negated identity (a steepest-ascent step). The parameters and likelihood are
+    ''' put back afterwards.
     ''' </summary>
     Sub ComputeDerivatives(ByVal g As Integer, ByVal mode As Integer, ByRef model As Analysis3.AnalysisData, ByRef panel As FENBEFEN.PanelFrm)
         Dim n As Integer = model.Ni
@@ -59,12 +61,20 @@ Module CellFormatter
                 Next
                 Dim determinant As Double
                 MatrixPrinter.InvertMatrixInPlace(negHessian, n, determinant, 1.0E-12)
-                If determinant = 0 OrElse Double.IsNaN(determinant) Then .HessianSing = 1 Else .Vc = negHessian
+                If determinant = 0 OrElse Double.IsNaN(determinant) Then
+                    .HessianSing = 1
+                Else
+                    For a As Integer = 1 To n
+                        For b As Integer = 1 To n
+                            .Vc(a, b) = -negHessian(a, b)
+                        Next
+                    Next
+                End If
             End If
             If mode = 0 OrElse .HessianSing = 1 Then
                 ReDim .Vc(n, n)
                 For m As Integer = 1 To n
-                    .Vc(m, m) = 1
+                    .Vc(m, m) = -1
                 Next
             End If
         End With
@@ -91,6 +101,37 @@ Module CellFormatter
         If b > 0 Then point(b) += db
         Return point
     End Function
+
+    ''' <summary>
+    ''' Readies permutations 0 and 1 (permutation 1 searches, 0 takes the fit for the tests) and
+    ''' section 0: each starts from permutation 1's parameters.
+    ''' </summary>
+    Sub AllocateItems(ByRef model As Analysis3.AnalysisData)
+        If model.Perm Is Nothing OrElse model.Perm.Length < 2 Then ReDim Preserve model.Perm(1)
+        If model.Sect Is Nothing Then ReDim model.Sect(0)
+        model.Perm(0) = ConvergenceChecker.Copy(model.Perm(1))
+        model.Sect(0) = ConvergenceChecker.Copy(model.Perm(1))
+        ReDim model.Perm(1).Subject(3)
+    End Sub
+
+    ''' <summary>
+    ''' Section g takes permutation g's fit (with its derivatives), and S_Square the sum of the
+    ''' squared residuals of the fixed effects over the subjects (ModelEstimator.ComputeResiduals).
+    ''' </summary>
+    Sub EvaluateSumsOfSquares(ByVal g As Integer, ByRef model As Analysis3.AnalysisData, ByRef panel As FENBEFEN.PanelFrm)
+        model.Sect(g) = ConvergenceChecker.Copy(model.Perm(g))
+        model.Pool_E.B = model.Perm(g).B
+        model.S_Square = 0
+        model.ScratchFile.Seek(0, IO.SeekOrigin.Begin)
+        For s As Integer = 1 To model.NumSubject
+            Dim record As Analysis3.MxM_SDataType = Nothing
+            model.ScratchFile.ReadRecord(record)
+            ModelEstimator.ComputeResiduals(model.Pool_E, record)
+            For j As Integer = 1 To record.Ni
+                model.S_Square += record.EI(j, 1) ^ 2
+            Next
+        Next
+    End Sub
 
     ''' <summary>One linear test per term of the significance model, each labelled with its term.</summary>
     Sub InitializeLinTests(ByRef model As Analysis3.AnalysisData)

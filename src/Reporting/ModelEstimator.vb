@@ -576,6 +576,7 @@ Namespace Reporting
 
             k = 0
 
+            ReDim PoolBase.CovSpecs(5)
             ' Read restricted covariance info for each of the 5 different expressions
             For i = 1 To 5
                 Select Case i

@@ -234,6 +234,12 @@ Partial Module ReportModel
             End If
         End Sub
 
+        ''' <summary>Writes a record whole (serialized) at the end of the file opened for writing.</summary>
+        Public Sub WriteRecord(Of T)(ByVal record As T)
+            Dim formatter As New Runtime.Serialization.Formatters.Binary.BinaryFormatter()
+            formatter.Serialize(_writer.BaseStream, record)
+        End Sub
+
         ''' <summary>Reads the next record, stored whole (serialized) in the file, into record.</summary>
         Public Sub ReadRecord(Of T)(ByRef record As T)
             record = CType(New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Deserialize(_reader.BaseStream), T)
