@@ -51,6 +51,19 @@ Module ClusterSteps
         Return n
     End Function
 
+    ''' <summary>
+    ''' The variables of a cluster panel's cell 1 (the program's message where it names none), their
+    ''' rows labelled by the variable of cell labelCell (ReadRows), scaled as cell scaleCell says
+    ''' (ScaleColumns; scaleCell 0 for none). Returns the rows' count, 0 without variables.
+    ''' </summary>
+    Function ReadPanelRows(ByVal cells() As ReportTypes.CellRecord, ByVal labelCell As Integer, ByVal scaleCell As Integer, ByRef variables() As Factors.FactorType, ByRef data(,) As Double, ByRef labels() As String) As Integer
+        variables = PlotTableReport.Variables(cells(1).Values(0), 997236)
+        If variables Is Nothing Then Return 0
+        Dim n As Integer = ReadRows(variables, cells(labelCell).Values(0), data, labels)
+        If scaleCell > 0 Then ScaleColumns(CInt(cells(scaleCell).Values(0)), data)
+        Return n
+    End Function
+
     ''' <summary>With scale 1 each column is divided by its standard deviation; other scales leave the data.</summary>
     Sub ScaleColumns(ByVal scale As Integer, ByRef data(,) As Double)
         If scale <> 1 Then Exit Sub

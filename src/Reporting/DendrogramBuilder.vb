@@ -22,13 +22,9 @@ Friend NotInheritable Class DendrogramBuilder
     End Sub
 
     Private Sub Cluster(ByVal cells() As ReportTypes.CellRecord, ByVal panel As FENBEFEN.PanelFrm)
-        Dim variables() As Factors.FactorType = PlotTableReport.Variables(cells(1).Values(0), 997236)
-        If variables Is Nothing Then Exit Sub
-        Dim data(,) As Double = Nothing
-        Dim labels() As String = Nothing
-        Dim n As Integer = ClusterSteps.ReadRows(variables, cells(2).Values(0), data, labels)
+        Dim variables() As Factors.FactorType = Nothing, data(,) As Double = Nothing, labels() As String = Nothing
+        Dim n As Integer = ClusterSteps.ReadPanelRows(cells, 2, 5, variables, data, labels)
         If n < 2 Then Exit Sub
-        ClusterSteps.ScaleColumns(CInt(cells(5).Values(0)), data)
         Dim model As ClusterModel.ClusterType
         Dim method As Integer = Math.Max(0, Math.Min(6, CInt(Val(cells(3).Values(0)))))
         Dim kind As Integer = If(CInt(Val(cells(4).Values(0))) = 1, 1, 0)

@@ -20,13 +20,10 @@ Friend NotInheritable Class PieChartReport
     End Sub
 
     Private Sub HeatMap(ByVal cells() As ReportTypes.CellRecord, ByVal panel As FENBEFEN.PanelFrm)
-        Dim variables() As Factors.FactorType = PlotTableReport.Variables(cells(1).Values(0), 997236)
-        If variables Is Nothing Then Exit Sub
-        Dim data(,) As Double = Nothing
-        Dim labels() As String = Nothing
-        Dim n As Integer = ClusterSteps.ReadRows(variables, cells(7).Values(0), data, labels)
-        Dim p As Integer = variables.Length - 1
+        Dim variables() As Factors.FactorType = Nothing, data(,) As Double = Nothing, labels() As String = Nothing
+        Dim n As Integer = ClusterSteps.ReadPanelRows(cells, 7, 0, variables, data, labels)
         If n < 2 Then Exit Sub
+        Dim p As Integer = variables.Length - 1
         Dim names(p) As String
         For j As Integer = 1 To p
             names(j) = ColumnWriter.FormatFactor(variables(j), CInt(cells(18).Values(0)), 0)

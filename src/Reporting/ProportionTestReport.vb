@@ -17,13 +17,9 @@ Friend NotInheritable Class ProportionTestReport
     End Sub
 
     Private Sub Partition(ByVal cells() As ReportTypes.CellRecord, ByVal panel As FENBEFEN.PanelFrm)
-        Dim variables() As Factors.FactorType = PlotTableReport.Variables(cells(1).Values(0), 997236)
-        If variables Is Nothing Then Exit Sub
-        Dim data(,) As Double = Nothing
-        Dim labels() As String = Nothing
-        Dim n As Integer = ClusterSteps.ReadRows(variables, cells(2).Values(0), data, labels)
+        Dim variables() As Factors.FactorType = Nothing, data(,) As Double = Nothing, labels() As String = Nothing
+        Dim n As Integer = ClusterSteps.ReadPanelRows(cells, 2, 5, variables, data, labels)
         If n < 1 Then Exit Sub
-        ClusterSteps.ScaleColumns(CInt(cells(5).Values(0)), data)
         Dim model As ClusterModel.ClusterType
         Dim kind As Integer = If(CInt(Val(cells(4).Values(0))) = 1, 1, 0)
         Dim d(,) As Double = ClusterSteps.Distances(data, kind, model)
