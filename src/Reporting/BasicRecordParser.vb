@@ -145,13 +145,14 @@ Namespace Reporting
                 Case 6
                     ' Hierarchical clustering: the cells DendrogramBuilder reads.
                     text = "Variables"
-                    count = 12
+                    count = 13
                     ReDim lines(count)
                     With calculator
                         .Push(200, 110)
                         lines(1) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(2) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Row labels", "", 0, 200, 0, 0, "", 0, 0, 0)
-                        lines(3) = .BuildSizedButton(_ButtonType.TextBox_3, "Linkage (0 single, 1 complete, 2 simple average, 3 group average, 4 median, 5 centroid, 6 Ward)", "3", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(13) = .BuildSubHeadingPanel("Linkage: 0 single, 1 complete, 2 simple average, 3 group average, 4 median, 5 centroid, 6 Ward", 0, 0, 0, 0)
+                        lines(3) = .BuildSizedButton(_ButtonType.TextBox_3, "Linkage", "3", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                         lines(4) = .BuildSizedButton(_ButtonType.TextBox_3, "Distance (0 Euclidean, 1 Manhattan)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                         lines(5) = .BuildCheckBox("Scale by standard deviation", 1, 0, 0, "", 0, 0)
                         lines(6) = .BuildButton(_ButtonType.Combo_4, "Clusters", "3", 0, 0, 110, 0, 0, "", 0, 0, 0)

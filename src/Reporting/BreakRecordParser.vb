@@ -16,7 +16,7 @@ Namespace Reporting
                         lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Subject", "", 0, 200, 0, 0, "", 0, 0, 0)
                         lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Time", "", 0, 200, 0, 0, "", 0, 0, 0)
                         lines(4) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group factor", "", 0, 200, 0, 0, "", 0, 0, 0)
-                        lines(5) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Method (0 maximum likelihood, 1 restricted)", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(5) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Method (0 ML, 1 REML)", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                         lines(6) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Maximum iterations", "50", 0, 0, 110, 0, 0, "", 0, 0, 0)
                         lines(7) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Tolerance", "1E-08", 0, 0, 110, 0, 0, "", 0, 0, 0)
                         lines(8) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0)
