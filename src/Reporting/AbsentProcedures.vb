@@ -4,13 +4,6 @@
 ' throws NotImplementedException naming its procedure until the class is written.
 Namespace Reporting
 
-    ''' <summary>Procedure 18.</summary>
-    Friend NotInheritable Class SignTestReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (SignTestReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 29.</summary>
     Friend NotInheritable Class CodeTableReport
         Friend Sub BuildTable(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -93,20 +86,6 @@ Namespace Reporting
     Friend NotInheritable Class SalesComparisonCalculator
         Friend Sub GenerateReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (SalesComparisonCalculator) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 177.</summary>
-    Friend NotInheritable Class FitReportBuilder
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (FitReportBuilder) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 182.</summary>
-    Friend NotInheritable Class CrossOverReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (CrossOverReport) is not in this build")
         End Sub
     End Class
 
