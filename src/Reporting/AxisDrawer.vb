@@ -439,17 +439,9 @@ Module AxisDrawer
         FinishImage(stage, target, imageHandle, right, bottom, fontName)
     End Sub
 
-    ''' <summary>Saves a finished picture; sizeFlag 1 halves it.</summary>
+    ''' <summary>Saves a finished picture as the report reads it (SaveMetaFile); sizeFlag 1 halves it.</summary>
     Sub SaveImage(ByVal imageHandle As Integer, ByVal fileName As String, ByVal sizeFlag As Integer)
-        Dim picture As Bitmap = HandleOf(Of Bitmap)(imageHandle)
-        If picture Is Nothing Then Exit Sub
-        If sizeFlag = 1 Then
-            Using half As New Bitmap(picture, Math.Max(picture.Width \ 2, 1), Math.Max(picture.Height \ 2, 1))
-                half.Save(fileName, Imaging.ImageFormat.Png)
-            End Using
-        Else
-            picture.Save(fileName, Imaging.ImageFormat.Png)
-        End If
+        SaveMetaFile(imageHandle, fileName, sizeFlag)
     End Sub
 
     ''' <summary>
