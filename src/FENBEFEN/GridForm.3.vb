@@ -168,7 +168,7 @@ Partial Public Class GridForm
     End Sub
 
     ''' <summary>Hands the clicks of the menu items that open no submenu to handler.</summary>
-    Private Shared Sub AddMenuHandler(ByVal items As ToolStripItemCollection, ByVal handler As EventHandler)
+    Friend Shared Sub AddMenuHandler(ByVal items As ToolStripItemCollection, ByVal handler As EventHandler)
         For Each item As ToolStripItem In items
             Dim menuItem As ToolStripMenuItem = TryCast(item, ToolStripMenuItem)
             If menuItem Is Nothing Then Continue For

@@ -178,6 +178,9 @@ Partial Public NotInheritable Class PanelFrm
         RecentButton.Image = DpiScaler.ApplyOpacity(RecentButton.Image, 1, True)
         FavoritesButton.Image = DpiScaler.ApplyOpacity(FavoritesButton.Image, 1, True)
         CurrentButton.Image = DpiScaler.ApplyOpacity(CurrentButton.Image, 1, True)
+        AddHandler RecentButton.Click, AddressOf MenuSetup.HandleRecentDropDown
+        AddHandler FavoritesButton.Click, AddressOf MenuSetup.HandleFavoritesDropDown
+        AddHandler CurrentButton.Click, AddressOf MenuSetup.HandleDropDownButtonOrangeSelected
         GetButtonOrangeO().Image = DpiScaler.ApplyOpacity(GetButtonOrangeO().Image, 1, True)
         GetButtonOrangeN().Image = DpiScaler.ApplyOpacity(GetButtonOrangeN().Image, 1, True)
         GetButtonOrangeM().Image = DpiScaler.ApplyOpacity(GetButtonOrangeM().Image, 1, True)

@@ -1618,6 +1618,9 @@ Partial Public NotInheritable Class PanelFrm
                     .Left = Left1
                     .Width = FieldWidth
                     .Height = FieldHeight
+                    ' The layout's width and height of a plot button are hidden numbers (read as 0):
+                    ' the button grows to hold its image.
+                    .AutoSize = True
 
                     .Visible = True
 

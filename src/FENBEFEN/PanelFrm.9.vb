@@ -169,6 +169,8 @@ Partial Public NotInheritable Class PanelFrm
 
         ReDim Me.MnuWindow(16)
         MenuSetup.InitializeMenus(Me)
+        GridForm.AddMenuHandler(Menu_Window.DropDownItems, AddressOf MenuSetup.HandleWindowMenuClick)
+        GridForm.AddMenuHandler(Menu_Help.DropDownItems, AddressOf MenuSetup.HandleHelpMenuClick)
 
         stemp = ReportSettings.Procs(ProcIdNum).ComponentName
         stemp2 = stemp & StringTable.GetString(81709)

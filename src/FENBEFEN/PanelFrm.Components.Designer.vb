@@ -5,7 +5,6 @@ Partial Public NotInheritable Class PanelFrm
     ' Controls the code uses and no other part of the class declares.
     Friend WithEvents MainSplitter As System.Windows.Forms.SplitContainer
     Friend WithEvents SplitContainerA As RENLEVO1.SplitContainerNC
-    Friend WithEvents AboutMenu As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents AboutMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ApplyButton As RENLEVO1.ButtonOrange
     Friend WithEvents ButtonA As RENLEVO1.ButtonNC
@@ -95,7 +94,7 @@ Partial Public NotInheritable Class PanelFrm
     Friend WithEvents WindowMenu As System.Windows.Forms.ToolStripMenuItem
 
     Friend Function GetAboutMenu() As System.Windows.Forms.ToolStripMenuItem
-        Return AboutMenu
+        Return Menu_Run
     End Function
 
     Friend Function GetAboutMenuItem() As System.Windows.Forms.ToolStripMenuItem
@@ -1601,7 +1600,6 @@ Partial Public NotInheritable Class PanelFrm
         Me.Menu_Window_OutputGallery = New System.Windows.Forms.ToolStripMenuItem()
         Me.Menu_Window_Spreadsheet = New System.Windows.Forms.ToolStripMenuItem()
         Me.Menu_Help_MoreHelp_QuickStart = New System.Windows.Forms.ToolStripMenuItem()
-        Me.AboutMenu = New System.Windows.Forms.ToolStripMenuItem()
         Me.AboutMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ClickMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ClickMenuItemE = New System.Windows.Forms.ToolStripMenuItem()
@@ -1702,7 +1700,7 @@ Partial Public NotInheritable Class PanelFrm
         '
         'MenuStrip1
         '
-        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_File, Me.Menu_Run, Me.Menu_Help, Me.Menu_Window, Me.Menu_UpdateNotes, Me.Menu_Tools, Me.Menu_Graphics, Me.Menu_Analysis, Me.menuFile, Me.menuRun, Me.menuOneWay2, Me.menuKapMeier5, Me.menuTTest2NI2, Me.menuClustHeapMap, Me.AboutMenu, Me.AboutMenuItem, Me.ClickMenuItem, Me.ClickMenuItemE, Me.EditMenu, Me.ExitMenu, Me.HelpMenu, Me.LastMenuItem, Me.MenuEntry08, Me.MenuEntry09, Me.MenuEntry11, Me.MenuEntry14, Me.MenuItemB, Me.MenuItemC, Me.MenuItemF, Me.MenuItemL, Me.MenuItemM, Me.MenuItemN, Me.MenuItemO, Me.MenuItemOne, Me.MenuItemP, Me.MenuItemQ, Me.MenuItemR, Me.MenuItemTwo, Me.OpenMenuItem, Me.SaveMenuItem, Me.SecondaryMenuItem, Me.ToolsMenu, Me.ViewMenu, Me.WindowMenu})
+        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_File, Me.Menu_Run, Me.MenuItemOne, Me.Menu_Help, Me.Menu_Window, Me.Menu_UpdateNotes, Me.Menu_Tools, Me.Menu_Graphics, Me.Menu_Analysis, Me.menuFile, Me.menuRun, Me.menuOneWay2, Me.menuKapMeier5, Me.menuTTest2NI2, Me.menuClustHeapMap, Me.AboutMenuItem, Me.ClickMenuItem, Me.ClickMenuItemE, Me.EditMenu, Me.ExitMenu, Me.HelpMenu, Me.LastMenuItem, Me.MenuEntry08, Me.MenuEntry09, Me.MenuEntry11, Me.MenuEntry14, Me.MenuItemB, Me.MenuItemC, Me.MenuItemF, Me.MenuItemL, Me.MenuItemM, Me.MenuItemN, Me.MenuItemO, Me.MenuItemP, Me.MenuItemQ, Me.MenuItemR, Me.MenuItemTwo, Me.OpenMenuItem, Me.SaveMenuItem, Me.SecondaryMenuItem, Me.ToolsMenu, Me.ViewMenu, Me.WindowMenu})
         Me.MenuStrip1.Name = "MenuStrip1"
         '
         'Context_Edit_Spreadsheet
@@ -1849,7 +1847,7 @@ Partial Public NotInheritable Class PanelFrm
         '
         'Menu_Window
         '
-        Me.Menu_Window.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripMenuItem5, Me.Menu_Window_Separator2, Me.Menu_Window_Favorites, Me.Menu_Window_Recent, Me.Menu_Window_Separator, Me.Menu_Window_Last1, Me.Menu_Window_Last2, Me.Menu_Window_Last3, Me.Menu_Window_Last4, Me.Menu_Window_Last5, Me.Menu_Window_Last6, Me.Menu_Window_PASSHome, Me.Menu_Window_Output, Me.Menu_Window_Spreadsheet})
+        Me.Menu_Window.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripMenuItem5, Me.Menu_Window_Separator2, Me.Menu_Window_Favorites, Me.Menu_Window_Recent, Me.Menu_Window_Separator, Me.Menu_Window_Last1, Me.Menu_Window_Last2, Me.Menu_Window_Last3, Me.Menu_Window_Last4, Me.Menu_Window_Last5, Me.Menu_Window_Last6, Me.Menu_Window_PASSHome, Me.Menu_Window_Output, Me.Menu_Window_OutputGallery, Me.ToolStripSeparator54, Me.Menu_Window_OutputSaved1, Me.Menu_Window_OutputSaved2, Me.Menu_Window_OutputSaved3, Me.Menu_Window_OutputSaved4, Me.Menu_Window_OutputSaved5, Me.Menu_Window_Spreadsheet})
         Me.Menu_Window.Name = "Menu_Window"
         Me.Menu_Window.Text = "Window"
         '
@@ -7021,7 +7019,6 @@ Partial Public NotInheritable Class PanelFrm
         '
         'Menu_Window_Output
         '
-        Me.Menu_Window_Output.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_Window_OutputSaved1, Me.Menu_Window_OutputSaved2, Me.Menu_Window_OutputSaved3, Me.Menu_Window_OutputSaved4, Me.Menu_Window_OutputSaved5, Me.ToolStripSeparator54, Me.Menu_Window_OutputGallery})
         Me.Menu_Window_Output.Name = "Menu_Window_Output"
         Me.Menu_Window_Output.Text = "Output"
         '
@@ -7039,11 +7036,6 @@ Partial Public NotInheritable Class PanelFrm
         '
         Me.Menu_Help_MoreHelp_QuickStart.Name = "Menu_Help_MoreHelp_QuickStart"
         Me.Menu_Help_MoreHelp_QuickStart.Text = "Quick Start"
-        '
-        'AboutMenu
-        '
-        Me.AboutMenu.Name = "AboutMenu"
-        Me.AboutMenu.Text = "About Menu"
         '
         'AboutMenuItem
         '
@@ -7138,7 +7130,7 @@ Partial Public NotInheritable Class PanelFrm
         'MenuItemOne
         '
         Me.MenuItemOne.Name = "MenuItemOne"
-        Me.MenuItemOne.Text = "Menu Item One"
+        Me.MenuItemOne.Text = "Abort"
         '
         'MenuItemP
         '
@@ -7203,21 +7195,27 @@ Partial Public NotInheritable Class PanelFrm
         '
         'RecentButton
         '
-        Me.RecentButton.Location = New System.Drawing.Point(4, 2)
-        Me.RecentButton.Size = New System.Drawing.Size(90, 28)
+        Me.RecentButton.Location = New System.Drawing.Point(88, 4)
+        Me.RecentButton.Size = New System.Drawing.Size(80, 28)
         Me.RecentButton.Name = "RecentButton"
+        Me.RecentButton.Text = "Recent"
+        Me.RecentButton.ContextMenuStrip = Me.RecentList
         '
         'FavoritesButton
         '
-        Me.FavoritesButton.Location = New System.Drawing.Point(98, 2)
-        Me.FavoritesButton.Size = New System.Drawing.Size(90, 28)
+        Me.FavoritesButton.Location = New System.Drawing.Point(172, 4)
+        Me.FavoritesButton.Size = New System.Drawing.Size(80, 28)
         Me.FavoritesButton.Name = "FavoritesButton"
+        Me.FavoritesButton.Text = "Favorites"
+        Me.FavoritesButton.ContextMenuStrip = Me.FavoritesList
         '
         'CurrentButton
         '
-        Me.CurrentButton.Location = New System.Drawing.Point(192, 2)
-        Me.CurrentButton.Size = New System.Drawing.Size(90, 28)
+        Me.CurrentButton.Location = New System.Drawing.Point(256, 4)
+        Me.CurrentButton.Size = New System.Drawing.Size(80, 28)
         Me.CurrentButton.Name = "CurrentButton"
+        Me.CurrentButton.Text = "Current"
+        Me.CurrentButton.ContextMenuStrip = Me.CurrentsList
         '
         'SplitContainerA
         '
@@ -7327,9 +7325,10 @@ Partial Public NotInheritable Class PanelFrm
         '
         'ButtonOrangeL
         '
-        Me.ButtonOrangeL.Location = New System.Drawing.Point(1790, 2)
-        Me.ButtonOrangeL.Size = New System.Drawing.Size(90, 28)
+        Me.ButtonOrangeL.Location = New System.Drawing.Point(518, 4)
+        Me.ButtonOrangeL.Size = New System.Drawing.Size(80, 28)
         Me.ButtonOrangeL.Name = "ButtonOrangeL"
+        Me.ButtonOrangeL.Text = "Purchase"
         '
         'ButtonOrangeM
         '
@@ -7339,9 +7338,10 @@ Partial Public NotInheritable Class PanelFrm
         '
         'ButtonOrangeN
         '
-        Me.ButtonOrangeN.Location = New System.Drawing.Point(1978, 2)
-        Me.ButtonOrangeN.Size = New System.Drawing.Size(90, 28)
+        Me.ButtonOrangeN.Location = New System.Drawing.Point(454, 4)
+        Me.ButtonOrangeN.Size = New System.Drawing.Size(60, 28)
         Me.ButtonOrangeN.Name = "ButtonOrangeN"
+        Me.ButtonOrangeN.Text = "Help"
         '
         'ButtonOrangeO
         '
@@ -7351,9 +7351,10 @@ Partial Public NotInheritable Class PanelFrm
         '
         'CancelButton
         '
-        Me.CancelButton.Location = New System.Drawing.Point(2166, 2)
-        Me.CancelButton.Size = New System.Drawing.Size(90, 28)
+        Me.CancelButton.Location = New System.Drawing.Point(340, 4)
+        Me.CancelButton.Size = New System.Drawing.Size(110, 28)
         Me.CancelButton.Name = "CancelButton"
+        Me.CancelButton.Text = "Add to Favorites"
         '
         'CaptionLabel
         '
@@ -7424,8 +7425,9 @@ Partial Public NotInheritable Class PanelFrm
         'GreenButton
         '
         Me.GreenButton.Location = New System.Drawing.Point(4, 4)
-        Me.GreenButton.Size = New System.Drawing.Size(90, 28)
+        Me.GreenButton.Size = New System.Drawing.Size(80, 28)
         Me.GreenButton.Name = "GreenButton"
+        Me.GreenButton.Text = "Run"
         '
         'HeaderPanel
         '
@@ -7510,9 +7512,11 @@ Partial Public NotInheritable Class PanelFrm
         '
         'RedButton
         '
-        Me.RedButton.Location = New System.Drawing.Point(4738, 2)
-        Me.RedButton.Size = New System.Drawing.Size(90, 28)
+        Me.RedButton.Location = New System.Drawing.Point(4, 4)
+        Me.RedButton.Size = New System.Drawing.Size(80, 28)
         Me.RedButton.Name = "RedButton"
+        Me.RedButton.Text = "Abort"
+        Me.RedButton.Visible = False
         '
         'SaveButton
         '
@@ -7561,63 +7565,8 @@ Partial Public NotInheritable Class PanelFrm
         Me.TitleLabel.Location = New System.Drawing.Point(5660, 2)
         Me.TitleLabel.Size = New System.Drawing.Size(120, 20)
         Me.TitleLabel.Name = "TitleLabel"
-        Me.HeaderPanel.Controls.Add(Me.RecentButton)
-        Me.HeaderPanel.Controls.Add(Me.FavoritesButton)
-        Me.HeaderPanel.Controls.Add(Me.CurrentButton)
-        Me.HeaderPanel.Controls.Add(Me.ApplyButton)
-        Me.HeaderPanel.Controls.Add(Me.ButtonA)
-        Me.HeaderPanel.Controls.Add(Me.ButtonOrangeA)
-        Me.HeaderPanel.Controls.Add(Me.ButtonOrangeA2)
-        Me.HeaderPanel.Controls.Add(Me.ButtonOrangeB)
-        Me.HeaderPanel.Controls.Add(Me.ButtonOrangeB2)
-        Me.HeaderPanel.Controls.Add(Me.ButtonOrangeC)
-        Me.HeaderPanel.Controls.Add(Me.ButtonOrangeC2)
-        Me.HeaderPanel.Controls.Add(Me.ButtonOrangeD)
-        Me.HeaderPanel.Controls.Add(Me.ButtonOrangeE)
-        Me.HeaderPanel.Controls.Add(Me.ButtonOrangeF)
-        Me.HeaderPanel.Controls.Add(Me.ButtonOrangeG)
-        Me.HeaderPanel.Controls.Add(Me.ButtonOrangeH)
-        Me.HeaderPanel.Controls.Add(Me.ButtonOrangeI)
-        Me.HeaderPanel.Controls.Add(Me.ButtonOrangeJ)
-        Me.HeaderPanel.Controls.Add(Me.ButtonOrangeK)
-        Me.HeaderPanel.Controls.Add(Me.ButtonOrangeL)
-        Me.HeaderPanel.Controls.Add(Me.ButtonOrangeM)
-        Me.HeaderPanel.Controls.Add(Me.ButtonOrangeN)
-        Me.HeaderPanel.Controls.Add(Me.ButtonOrangeO)
-        Me.HeaderPanel.Controls.Add(Me.CancelButton)
-        Me.HeaderPanel.Controls.Add(Me.CaptionLabel)
-        Me.HeaderPanel.Controls.Add(Me.CheckedListBox)
-        Me.HeaderPanel.Controls.Add(Me.CloseButton)
-        Me.HeaderPanel.Controls.Add(Me.CurvedPanelBottom)
-        Me.HeaderPanel.Controls.Add(Me.CurvedPanelLeft)
-        Me.HeaderPanel.Controls.Add(Me.CurvedPanelRight)
-        Me.HeaderPanel.Controls.Add(Me.EnabledCheckBox)
-        Me.HeaderPanel.Controls.Add(Me.ExportButton)
-        Me.HeaderPanel.Controls.Add(Me.FilterComboBox)
-        Me.HeaderPanel.Controls.Add(Me.FooterPanel2)
-        Me.HeaderPanel.Controls.Add(Me.FooterPanel3)
-        Me.HeaderPanel.Controls.Add(Me.GreenButton)
-        Me.HeaderPanel.Controls.Add(Me.HelpButton)
+        Me.HeaderPanel.Controls.AddRange(New System.Windows.Forms.Control() {Me.GreenButton, Me.RedButton, Me.RecentButton, Me.FavoritesButton, Me.CurrentButton, Me.CancelButton, Me.ButtonOrangeN, Me.ButtonOrangeL, Me.CurvedPanelBottom})
         Me.MainPanel2.Controls.Add(Me.RichTextBox_Notes)
-        Me.HeaderPanel.Controls.Add(Me.NavButton)
-        Me.HeaderPanel.Controls.Add(Me.OpenButton)
-        Me.HeaderPanel.Controls.Add(Me.PanelA)
-        Me.HeaderPanel.Controls.Add(Me.PanelC)
-        Me.HeaderPanel.Controls.Add(Me.PanelCurvedD)
-        Me.HeaderPanel.Controls.Add(Me.PanelD)
-        Me.HeaderPanel.Controls.Add(Me.PanelI)
-        Me.HeaderPanel.Controls.Add(Me.PictureBox)
-        Me.HeaderPanel.Controls.Add(Me.PreviewPanel)
-        Me.HeaderPanel.Controls.Add(Me.PrintButton)
-        Me.HeaderPanel.Controls.Add(Me.RedButton)
-        Me.HeaderPanel.Controls.Add(Me.SaveButton)
-        Me.HeaderPanel.Controls.Add(Me.SearchTextBox)
-        Me.HeaderPanel.Controls.Add(Me.SelectionCheckBox)
-        Me.HeaderPanel.Controls.Add(Me.SettingsButton)
-        Me.HeaderPanel.Controls.Add(Me.SidePanel2)
-        Me.HeaderPanel.Controls.Add(Me.StatusLabel2)
-        Me.HeaderPanel.Controls.Add(Me.SubtitleLabel)
-        Me.HeaderPanel.Controls.Add(Me.TitleLabel)
         '
         'PanelFrm
         '

@@ -34,10 +34,10 @@ Partial Public NotInheritable Class PassForm
 
         ' The side panel is a square set inside the right edge of the search box, inset 1 pixel
         ' from its top, bottom and right.
-        GetSidePanel().Top = cmbSearch.Top + 1
-        GetSidePanel().Height = cmbSearch.Height - 2
+        GetSidePanel().Top = CboNavigateCats.Top + 1
+        GetSidePanel().Height = CboNavigateCats.Height - 2
         GetSidePanel().Width = GetSidePanel().Height
-        GetSidePanel().Left = cmbSearch.Right - GetSidePanel().Width - 1
+        GetSidePanel().Left = CboNavigateCats.Right - GetSidePanel().Width - 1
 
         btnTextSearch.Padding = New Padding(0, 0, 1, 1)
         btnTextSearch.Image = DpiScaler.ApplyOpacity(btnTextSearch.Image, 0.95, True)
@@ -149,7 +149,7 @@ Partial Public NotInheritable Class PassForm
 
     Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal keyData As Keys) As Boolean
         Dim handled As Boolean = False
-        If cmbSearch.Focused Then
+        If CboNavigateCats.Focused Then
             Select Case keyData
                 ' Enter in the search box runs the search as if its button had been clicked.
                 Case Keys.Return
@@ -187,13 +187,13 @@ Partial Public NotInheritable Class PassForm
             Select Case oMode
                 Case SettingsState.Primary
                     cmdBack.Enabled = False
-                    cmsRecent.Checked = True
+                    Menu_View_List.Checked = True
                 Case SettingsState.Secondary
                     cmdFwd.Enabled = False
-                    cmsFav.Checked = True
+                    Menu_View_Tiles.Checked = True
                 Case SettingsState.Tertiary
                     cmdCurrents.Enabled = False
-                    cmsCategories.Checked = True
+                    Menu_View_Icons.Checked = True
             End Select
             SelectNode(_searchText)
         End If
@@ -279,6 +279,8 @@ Partial Public NotInheritable Class PassForm
         MenuSetup.InitializeMenus(Me)
         Menu_Window_PASSHome.Visible = False
         AddHandler Menu_Help_PASSHomeHelp.Click, AddressOf HelpMenuClick
+        GridForm.AddMenuHandler(Menu_Window.DropDownItems, AddressOf MenuSetup.HandleWindowMenuClick)
+        GridForm.AddMenuHandler(Menu_Help.DropDownItems, AddressOf MenuSetup.HandleHelpMenuClick)
         GetMenuItemA().Visible = (ReportSettings.Licensing.Status = Edition.StatusCode.Ok)
         Menu_Help_PurchaseInfo.Visible = Not ReportSettings.Licensing.IsLicensed
         Menu_Help_DemoVideo.Visible = Not ReportSettings.Licensing.IsLicensed
@@ -295,7 +297,7 @@ Partial Public NotInheritable Class PassForm
 
     End Sub
 
-    Private Sub ShowOptionsDialog(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub ShowOptionsDialog(ByVal sender As Object, ByVal e As EventArgs) Handles Menu_Home_Options.Click
         Application.DoEvents()
         Dim OptionType As Integer = 1
         ProgressReporter.Initialize(OptionType, Me, AppContext.ActiveDocument.OptionsFrm)
@@ -305,40 +307,40 @@ Partial Public NotInheritable Class PassForm
         AppContext.ActiveDocument.OptionsFrm.Dispose()
     End Sub
 
-    Private Sub ResetBusyState(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub ResetBusyState(ByVal sender As Object, ByVal e As EventArgs) Handles Menu_Home_Exit.Click
         Application.DoEvents()
         _isInitialized = False
         ConfigLoader.ExitApp()
     End Sub
 
-    Private Sub HandleRefreshClick(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub HandleRefreshClick(ByVal sender As Object, ByVal e As EventArgs) Handles Menu_View_ToolBar.Click
         Application.DoEvents()
         TogglePanel()
     End Sub
 
-    Private Sub HandleRecentClick(d As Object, e As EventArgs)
+    Private Sub HandleRecentClick(d As Object, e As EventArgs) Handles cmdBack.Click, Menu_View_List.Click
         If _isLoaded Then
             SetListSource(SettingsState.Primary)
         End If
     End Sub
 
-    Private Sub HandleFavoritesClick(d As Object, e As EventArgs)
+    Private Sub HandleFavoritesClick(d As Object, e As EventArgs) Handles cmdFwd.Click, Menu_View_Tiles.Click
         If _isLoaded Then
             SetListSource(SettingsState.Secondary)
         End If
     End Sub
 
-    Private Sub HandleCurrentsClick(d As Object, e As EventArgs)
+    Private Sub HandleCurrentsClick(d As Object, e As EventArgs) Handles cmdCurrents.Click, Menu_View_Icons.Click
         If _isLoaded Then
             SetListSource(SettingsState.Tertiary)
         End If
     End Sub
 
-    Private Sub HandleExpandClick(d As Object, e As System.EventArgs)
+    Private Sub HandleExpandClick(d As Object, e As System.EventArgs) Handles Menu_View_Expand.Click
         TV1.ExpandAll()
     End Sub
 
-    Private Sub HandleCollapseClick(d As Object, e As System.EventArgs)
+    Private Sub HandleCollapseClick(d As Object, e As System.EventArgs) Handles Menu_View_Collapse.Click
         TV1.CollapseAll()
     End Sub
 

@@ -382,6 +382,9 @@ JumpOut2: Next i
         RecentButton.Image = DpiScaler.ApplyOpacity(RecentButton.Image, 1, True)
         FavoritesButton.Image = DpiScaler.ApplyOpacity(FavoritesButton.Image, 1, True)
         CurrentButton.Image = DpiScaler.ApplyOpacity(CurrentButton.Image, 1, True)
+        AddHandler RecentButton.Click, AddressOf MenuSetup.HandleRecentDropDown
+        AddHandler FavoritesButton.Click, AddressOf MenuSetup.HandleFavoritesDropDown
+        AddHandler CurrentButton.Click, AddressOf MenuSetup.HandleDropDownButtonOrangeSelected
         GetActionButton().Image = DpiScaler.ApplyOpacity(GetActionButton().Image, 1, True)
         DpiScaler.CenterPanelText(ContentPanel)
     End Sub

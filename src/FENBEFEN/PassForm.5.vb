@@ -85,9 +85,9 @@ Partial Public NotInheritable Class PassForm
 
     End Sub
 
-    Private Sub CollapseButtonClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CollapseButtonClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ActionButton.Click
 
-        HelpMenuItem.PerformClick()
+        Menu_View_ToolBar.PerformClick()
 
     End Sub
 
@@ -146,7 +146,7 @@ Partial Public NotInheritable Class PassForm
         ' TogglePanel reads this flag to choose the next state, so it has to change together with
         ' Visible.
         _isDirty = visible
-        HelpMenuItem.Checked = visible
+        Menu_View_ToolBar.Checked = visible
 
         If visible Then
             DpiScaler.ScalePanel(ContentPanel)

@@ -83,7 +83,7 @@ Partial Public NotInheritable Class PassForm
         AddHandler SourceMenuItem.Click, AddressOf OnMenuItemClick
     End Sub
 
-    Private Sub OnDropDownOpening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub OnDropDownOpening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ContextMenuStripLeftButtons.Opening
         ' Focus is moved to the clicked button only if it lacks focus. _isExpanded records that
         ' move, so closing the menu hands focus back to the strip only in that case.
         If Not _selectedButton.Focused Then
@@ -92,7 +92,7 @@ Partial Public NotInheritable Class PassForm
         End If
     End Sub
 
-    Private Sub OnDropDownClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolStripDropDownClosedEventArgs)
+    Private Sub OnDropDownClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolStripDropDownClosedEventArgs) Handles ContextMenuStripLeftButtons.Closed
         If _isExpanded Then
             Dim i As Boolean = MainButtonStrip.Focus
             _isExpanded = False
@@ -113,7 +113,7 @@ Partial Public NotInheritable Class PassForm
         End Select
     End Sub
 
-    Private Sub OnFocusRequested(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OnFocusRequested(ByVal sender As Object, ByVal e As System.EventArgs) Handles MainButtonStrip.Click
         Dim i As Boolean = MainButtonStrip.Focus
     End Sub
 

@@ -143,7 +143,7 @@ Partial Public NotInheritable Class PassForm
 
     End Sub
 
-    Private Sub OnSearchBoxEnter(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnSearchBoxEnter(ByVal sender As Object, ByVal e As EventArgs) Handles btnTextSearch.Click
 
         CboNavigateCats.Focus()
         RunSearch()
@@ -242,7 +242,7 @@ Partial Public NotInheritable Class PassForm
             _currentPath = StringTable.GetString(352971) & Trim(CboNavigateCats.Text) & StringTable.GetString(198336)
         End If
 
-        TreeView1.SelectedNode = Nothing
+        TV1.SelectedNode = Nothing
         ExportMenuItem.Text = StringTable.GetString(352042)
         With Me
             .SelectNode(CStr(0))
@@ -274,7 +274,7 @@ Partial Public NotInheritable Class PassForm
 
     End Sub
 
-    Private Sub ShowPlaceholderIfEmpty(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub ShowPlaceholderIfEmpty(ByVal sender As Object, ByVal e As EventArgs) Handles CboNavigateCats.Leave
 
         ' An empty box is refilled with the placeholder text in grey.
         If CboNavigateCats.Text = "" Or Trim(CboNavigateCats.Text) = _lastPath Then
@@ -286,7 +286,7 @@ Partial Public NotInheritable Class PassForm
 
     End Sub
 
-    Private Sub UpdatePlaceholderColor(sender As Object, e As EventArgs)
+    Private Sub UpdatePlaceholderColor(sender As Object, e As EventArgs) Handles CboNavigateCats.Enter, CboNavigateCats.TextChanged
 
         ' The placeholder turns grey only while the box does not have focus.
         If CboNavigateCats.Text = _lastPath And Not CboNavigateCats.Focused Then

@@ -6,7 +6,6 @@ Partial Public NotInheritable Class PassForm
     Friend WithEvents CloseButton As RENLEVO1.ButtonOrange
     Friend WithEvents ContentPanel As RENLEVO1.PanelNC
     Friend WithEvents ExportMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents HelpMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents LinkLabel As RENLEVO1.LabelNC
     Friend WithEvents MainMenu As System.Windows.Forms.MenuStrip
     Friend WithEvents MenuWindowSubItem As System.Windows.Forms.ToolStripMenuItem
@@ -36,24 +35,17 @@ Partial Public NotInheritable Class PassForm
     Friend WithEvents SecondaryFocusControl As RENLEVO1.PanelNC
     Friend WithEvents SourceMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents TV1 As System.Windows.Forms.TreeView
-    Friend WithEvents TreeView1 As System.Windows.Forms.TreeView
     Friend WithEvents btnCategories As RENLEVO1.ButtonOrange
     Friend WithEvents btnFavorites As RENLEVO1.ButtonOrange
     Friend WithEvents btnTextSearch As RENLEVO1.ButtonOrange
-    Friend WithEvents cmbSearch As RENLEVO1.ComboBoxNC
     Friend WithEvents cmdBack As RENLEVO1.ButtonOrange
     Friend WithEvents cmdCurrents As RENLEVO1.ButtonOrange
     Friend WithEvents cmdFwd As RENLEVO1.ButtonOrange
-    Friend WithEvents cmsCategories As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents cmsFav As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents cmsRecent As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents AboutButton As RENLEVO1.ButtonOrange
-    Friend WithEvents AboutMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ActionButton As RENLEVO1.ButtonOrange
     Friend Shadows WithEvents CancelButton As RENLEVO1.ButtonOrange
     Friend WithEvents ClickButtonB As RENLEVO1.ButtonOrange
     Friend WithEvents FifthButton As RENLEVO1.ButtonOrange
-    Friend WithEvents FilesMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents HomeButton As RENLEVO1.ButtonOrange
     Friend WithEvents MenuItemA As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItemC As System.Windows.Forms.ToolStripMenuItem
@@ -62,7 +54,6 @@ Partial Public NotInheritable Class PassForm
     Friend WithEvents OkButton As RENLEVO1.ButtonOrange
     Friend WithEvents OpenButton As RENLEVO1.ButtonOrange
     Friend WithEvents SecondaryButton As RENLEVO1.ButtonOrange
-    Friend WithEvents SettingsMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents TertiaryButton As RENLEVO1.ButtonOrange
 
     Friend Function GetAboutButton() As RENLEVO1.ButtonOrange
@@ -70,7 +61,7 @@ Partial Public NotInheritable Class PassForm
     End Function
 
     Friend Function GetAboutMenuItem() As System.Windows.Forms.ToolStripMenuItem
-        Return AboutMenuItem
+        Return Menu_View_Icons
     End Function
 
     Friend Function GetActionButton() As RENLEVO1.ButtonOrange
@@ -94,7 +85,7 @@ Partial Public NotInheritable Class PassForm
     End Function
 
     Friend Function GetFilesMenuItem() As System.Windows.Forms.ToolStripMenuItem
-        Return FilesMenuItem
+        Return Menu_View_List
     End Function
 
     Friend Function GetHomeButton() As RENLEVO1.ButtonOrange
@@ -134,7 +125,7 @@ Partial Public NotInheritable Class PassForm
     End Function
 
     Friend Function GetSettingsMenuItem() As System.Windows.Forms.ToolStripMenuItem
-        Return SettingsMenuItem
+        Return Menu_View_Tiles
     End Function
 
     Friend Function GetSidePanel() As RENLEVO1.PanelNC
@@ -1258,19 +1249,12 @@ Partial Public NotInheritable Class PassForm
         Me.ExportMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.GuideMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
         Me.GuideMenuItem2 = New System.Windows.Forms.ToolStripMenuItem()
-        Me.HelpMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuWindowSubItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.PagesMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.SourceMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.cmsCategories = New System.Windows.Forms.ToolStripMenuItem()
-        Me.cmsFav = New System.Windows.Forms.ToolStripMenuItem()
-        Me.cmsRecent = New System.Windows.Forms.ToolStripMenuItem()
-        Me.AboutMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.FilesMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuItemA = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuItemC = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuItemTwo = New System.Windows.Forms.ToolStripMenuItem()
-        Me.SettingsMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.Panel2 = New RENLEVO1.PanelNC()
         Me.SplitContainer1 = New System.Windows.Forms.SplitContainer()
         Me.FavoritesButton = New RENLEVO1.DropDownButtonOrange()
@@ -1297,11 +1281,9 @@ Partial Public NotInheritable Class PassForm
         Me.SaveButton = New RENLEVO1.ButtonOrange()
         Me.SecondaryFocusControl = New RENLEVO1.PanelNC()
         Me.TV1 = New System.Windows.Forms.TreeView()
-        Me.TreeView1 = New System.Windows.Forms.TreeView()
         Me.btnCategories = New RENLEVO1.ButtonOrange()
         Me.btnFavorites = New RENLEVO1.ButtonOrange()
         Me.btnTextSearch = New RENLEVO1.ButtonOrange()
-        Me.cmbSearch = New RENLEVO1.ComboBoxNC()
         Me.cmdBack = New RENLEVO1.ButtonOrange()
         Me.cmdCurrents = New RENLEVO1.ButtonOrange()
         Me.cmdFwd = New RENLEVO1.ButtonOrange()
@@ -1325,7 +1307,7 @@ Partial Public NotInheritable Class PassForm
         '
         'MainMenu
         '
-        Me.MainMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_View, Me.Menu_Window, Me.Menu_Test, Me.Menu_Home, Me.Menu_Help, Me.Menu_Tools, Me.Menu_Graphics, Me.Menu_Analysis, Me.ContactMenuItem1, Me.ContactMenuItem2, Me.ContactMenuItem3, Me.GuideMenuItem1, Me.GuideMenuItem2, Me.HelpMenuItem, Me.cmsCategories, Me.cmsFav, Me.cmsRecent, Me.AboutMenuItem, Me.FilesMenuItem, Me.MenuItemA, Me.MenuItemC, Me.MenuItemTwo, Me.SettingsMenuItem})
+        Me.MainMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_View, Me.Menu_Window, Me.Menu_Test, Me.Menu_Home, Me.Menu_Help, Me.Menu_Tools, Me.Menu_Graphics, Me.Menu_Analysis, Me.ContactMenuItem1, Me.ContactMenuItem2, Me.ContactMenuItem3, Me.GuideMenuItem1, Me.GuideMenuItem2, Me.MenuItemA, Me.MenuItemC})
         Me.MainMenu.Name = "MainMenu"
         '
         'ContextMenuStrip1
@@ -1346,7 +1328,7 @@ Partial Public NotInheritable Class PassForm
         '
         'Menu_Window
         '
-        Me.Menu_Window.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripSeparator51, Me.ToolStripSeparator54, Me.Menu_Window_Last1, Me.Menu_Window_Last2, Me.Menu_Window_Last3, Me.Menu_Window_Last4, Me.Menu_Window_Last5, Me.Menu_Window_Last6, Me.Menu_Window_Favorites, Me.Menu_Window_Recent, Me.Menu_Window_Separator, Me.Menu_Window_Separator2, Me.Menu_Window_PASSHome, Me.Menu_Window_Output, Me.Menu_Window_Spreadsheet, Me.MenuWindowSubItem})
+        Me.Menu_Window.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripSeparator51, Me.ToolStripSeparator54, Me.Menu_Window_Last1, Me.Menu_Window_Last2, Me.Menu_Window_Last3, Me.Menu_Window_Last4, Me.Menu_Window_Last5, Me.Menu_Window_Last6, Me.Menu_Window_Favorites, Me.Menu_Window_Recent, Me.Menu_Window_Separator, Me.Menu_Window_Separator2, Me.Menu_Window_PASSHome, Me.Menu_Window_Output, Me.Menu_Window_OutputGallery, Me.Menu_Window_OutputSaved1, Me.Menu_Window_OutputSaved2, Me.Menu_Window_OutputSaved3, Me.Menu_Window_OutputSaved4, Me.Menu_Window_OutputSaved5, Me.Menu_Window_Spreadsheet, Me.MenuWindowSubItem})
         Me.Menu_Window.Name = "Menu_Window"
         Me.Menu_Window.Text = "Window"
         '
@@ -1448,7 +1430,6 @@ Partial Public NotInheritable Class PassForm
         '
         'Menu_View_Collapse
         '
-        Me.Menu_View_Collapse.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.P_186_MeansTwoPoissonRatio, Me.P_185_MeansTwoPoissonDiff})
         Me.Menu_View_Collapse.Name = "Menu_View_Collapse"
         Me.Menu_View_Collapse.Text = "Collapse"
         '
@@ -1464,6 +1445,7 @@ Partial Public NotInheritable Class PassForm
         '
         'Menu_Test
         '
+        Me.Menu_Test.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.P_186_MeansTwoPoissonRatio, Me.P_185_MeansTwoPoissonDiff})
         Me.Menu_Test.Name = "Menu_Test"
         Me.Menu_Test.Text = "Test"
         '
@@ -1493,7 +1475,7 @@ Partial Public NotInheritable Class PassForm
         '
         'Menu_Help
         '
-        Me.Menu_Help.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_Help_About, Me.Menu_Help_LicenseKey, Me.ToolStripMenuItem4, Me.Menu_Help_MoreHelp, Me.Menu_Help_Updates, Me.Menu_Help_Citation, Me.Menu_Help_ContactUs, Me.ToolStripMenuItem6, Me.ToolStripMenuItem7, Me.ToolStripMenuItem5, Me.Menu_Help_Videos_Navigator, Me.Menu_Help_Videos_GettingStarted, Me.ToolStripSeparator49, Me.Menu_Help_Videos_AllVideos, Me.Menu_Help_GettingStartedWindow, Me.Menu_Help_DemoVideo, Me.Menu_Help_FeaturesVideo, Me.Menu_Help_PASSHomeHelp, Me.Menu_Help_Support, Me.Menu_Help_PurchaseInfo})
+        Me.Menu_Help.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_Help_About, Me.Menu_Help_LicenseKey, Me.ToolStripMenuItem4, Me.Menu_Help_MoreHelp, Me.Menu_Help_Updates, Me.Menu_Help_Citation, Me.Menu_Help_ContactUs, Me.ToolStripMenuItem6, Me.ToolStripMenuItem7, Me.ToolStripMenuItem5, Me.Menu_Help_Videos_Navigator, Me.Menu_Help_Videos_GettingStarted, Me.ToolStripSeparator49, Me.Menu_Help_Videos_AllVideos, Me.Menu_Help_GettingStartedWindow, Me.Menu_Help_DemoVideo, Me.Menu_Help_FeaturesVideo, Me.Menu_Help_PASSHomeHelp, Me.Menu_Help_Support, Me.Menu_Help_PurchaseInfo, Me.MenuItemTwo})
         Me.Menu_Help.Name = "Menu_Help"
         Me.Menu_Help.Text = "Help"
         '
@@ -6688,7 +6670,6 @@ Partial Public NotInheritable Class PassForm
         '
         'Menu_Window_Output
         '
-        Me.Menu_Window_Output.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_Window_OutputSaved1, Me.Menu_Window_OutputSaved2, Me.Menu_Window_OutputSaved3, Me.Menu_Window_OutputSaved4, Me.Menu_Window_OutputSaved5, Me.Menu_Window_OutputGallery})
         Me.Menu_Window_Output.Name = "Menu_Window_Output"
         Me.Menu_Window_Output.Text = "Output"
         '
@@ -6720,7 +6701,7 @@ Partial Public NotInheritable Class PassForm
         'ExportMenuItem
         '
         Me.ExportMenuItem.Name = "ExportMenuItem"
-        Me.ExportMenuItem.Text = "Export"
+        Me.ExportMenuItem.Text = "Add to Favorites"
         '
         'GuideMenuItem1
         '
@@ -6732,11 +6713,6 @@ Partial Public NotInheritable Class PassForm
         Me.GuideMenuItem2.Name = "GuideMenuItem2"
         Me.GuideMenuItem2.Text = "Guide2"
         '
-        'HelpMenuItem
-        '
-        Me.HelpMenuItem.Name = "HelpMenuItem"
-        Me.HelpMenuItem.Text = "Help"
-        '
         'MenuWindowSubItem
         '
         Me.MenuWindowSubItem.Name = "MenuWindowSubItem"
@@ -6745,37 +6721,12 @@ Partial Public NotInheritable Class PassForm
         'PagesMenuItem
         '
         Me.PagesMenuItem.Name = "PagesMenuItem"
-        Me.PagesMenuItem.Text = "Pages"
+        Me.PagesMenuItem.Text = "Open"
         '
         'SourceMenuItem
         '
         Me.SourceMenuItem.Name = "SourceMenuItem"
-        Me.SourceMenuItem.Text = "Source"
-        '
-        'cmsCategories
-        '
-        Me.cmsCategories.Name = "cmsCategories"
-        Me.cmsCategories.Text = "cms Categories"
-        '
-        'cmsFav
-        '
-        Me.cmsFav.Name = "cmsFav"
-        Me.cmsFav.Text = "cms Fav"
-        '
-        'cmsRecent
-        '
-        Me.cmsRecent.Name = "cmsRecent"
-        Me.cmsRecent.Text = "cms Recent"
-        '
-        'AboutMenuItem
-        '
-        Me.AboutMenuItem.Name = "AboutMenuItem"
-        Me.AboutMenuItem.Text = "About"
-        '
-        'FilesMenuItem
-        '
-        Me.FilesMenuItem.Name = "FilesMenuItem"
-        Me.FilesMenuItem.Text = "Files"
+        Me.SourceMenuItem.Text = "Help"
         '
         'MenuItemA
         '
@@ -6790,329 +6741,168 @@ Partial Public NotInheritable Class PassForm
         'MenuItemTwo
         '
         Me.MenuItemTwo.Name = "MenuItemTwo"
-        Me.MenuItemTwo.Text = "Menu Item Two"
-        '
-        'SettingsMenuItem
-        '
-        Me.SettingsMenuItem.Name = "SettingsMenuItem"
-        Me.SettingsMenuItem.Text = "Settings"
+        Me.MenuItemTwo.Text = "Feedback"
         '
         'SplitContainer1
         '
         Me.SplitContainer1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.SplitContainer1.Name = "SplitContainer1"
         Me.SplitContainer1.Panel1.Controls.Add(Me.TV1)
+        Me.SplitContainer1.Panel2.Controls.Add(Me.ListPanel)
         Me.SplitContainer1.Panel2.Controls.Add(Me.ContentPanel)
         Me.SplitContainer1.Panel2.Controls.Add(Me.MainTopPnl)
-        '
-        'Panel2
-        '
-        Me.Panel2.Location = New System.Drawing.Point(4, 2)
-        Me.Panel2.Size = New System.Drawing.Size(100, 28)
-        Me.Panel2.Name = "Panel2"
-        '
-        'FavoritesButton
-        '
-        Me.FavoritesButton.Location = New System.Drawing.Point(108, 2)
-        Me.FavoritesButton.Size = New System.Drawing.Size(90, 28)
-        Me.FavoritesButton.Name = "FavoritesButton"
-        '
-        'RecentButton
-        '
-        Me.RecentButton.Location = New System.Drawing.Point(202, 2)
-        Me.RecentButton.Size = New System.Drawing.Size(90, 28)
-        Me.RecentButton.Name = "RecentButton"
-        '
-        'CurrentButton
-        '
-        Me.CurrentButton.Location = New System.Drawing.Point(296, 2)
-        Me.CurrentButton.Size = New System.Drawing.Size(90, 28)
-        Me.CurrentButton.Name = "CurrentButton"
-        '
-        'ButtonFiller
-        '
-        Me.ButtonFiller.Location = New System.Drawing.Point(390, 2)
-        Me.ButtonFiller.Size = New System.Drawing.Size(90, 28)
-        Me.ButtonFiller.Name = "ButtonFiller"
-        '
-        'CboNavigateCats
-        '
-        Me.CboNavigateCats.Location = New System.Drawing.Point(484, 2)
-        Me.CboNavigateCats.Size = New System.Drawing.Size(160, 24)
-        Me.CboNavigateCats.Name = "CboNavigateCats"
-        '
-        'CloseButton
-        '
-        Me.CloseButton.Location = New System.Drawing.Point(648, 2)
-        Me.CloseButton.Size = New System.Drawing.Size(90, 28)
-        Me.CloseButton.Name = "CloseButton"
-        '
-        'ContactButton1
-        '
-        Me.ContactButton1.Location = New System.Drawing.Point(742, 2)
-        Me.ContactButton1.Size = New System.Drawing.Size(90, 28)
-        Me.ContactButton1.Name = "ContactButton1"
-        '
-        'ContactButton2
-        '
-        Me.ContactButton2.Location = New System.Drawing.Point(836, 2)
-        Me.ContactButton2.Size = New System.Drawing.Size(90, 28)
-        Me.ContactButton2.Name = "ContactButton2"
-        '
-        'ContactButton3
-        '
-        Me.ContactButton3.Location = New System.Drawing.Point(930, 2)
-        Me.ContactButton3.Size = New System.Drawing.Size(90, 28)
-        Me.ContactButton3.Name = "ContactButton3"
-        '
-        'ContentPanel
-        '
-        Me.ContentPanel.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.ContentPanel.Name = "ContentPanel"
-        '
-        'FilterLbl
-        '
-        Me.FilterLbl.Location = New System.Drawing.Point(1024, 2)
-        Me.FilterLbl.Size = New System.Drawing.Size(120, 20)
-        Me.FilterLbl.Name = "FilterLbl"
-        '
-        'GuideButton1
-        '
-        Me.GuideButton1.Location = New System.Drawing.Point(1148, 2)
-        Me.GuideButton1.Size = New System.Drawing.Size(90, 28)
-        Me.GuideButton1.Name = "GuideButton1"
-        '
-        'GuideButton2
-        '
-        Me.GuideButton2.Location = New System.Drawing.Point(1242, 2)
-        Me.GuideButton2.Size = New System.Drawing.Size(90, 28)
-        Me.GuideButton2.Name = "GuideButton2"
-        '
-        'LinkLabel
-        '
-        Me.LinkLabel.Dock = System.Windows.Forms.DockStyle.Top
-        Me.LinkLabel.Name = "LinkLabel"
-        '
-        'ListPanel
-        '
-        Me.ListPanel.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.ListPanel.Name = "ListPanel"
-        '
-        'MainButtonStrip
-        '
-        Me.MainButtonStrip.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.MainButtonStrip.AutoScroll = True
-        Me.MainButtonStrip.Name = "MainButtonStrip"
-        '
-        'MainTopPnl
-        '
-        Me.MainTopPnl.Dock = System.Windows.Forms.DockStyle.Top
-        Me.MainTopPnl.Name = "MainTopPnl"
-        '
-        'PASSHelpLinkLbl
-        '
-        Me.PASSHelpLinkLbl.Location = New System.Drawing.Point(1668, 2)
-        Me.PASSHelpLinkLbl.Size = New System.Drawing.Size(120, 20)
-        Me.PASSHelpLinkLbl.Name = "PASSHelpLinkLbl"
-        '
-        'PrimaryFocusControl
-        '
-        Me.PrimaryFocusControl.Location = New System.Drawing.Point(1792, 2)
-        Me.PrimaryFocusControl.Size = New System.Drawing.Size(100, 28)
-        Me.PrimaryFocusControl.Name = "PrimaryFocusControl"
-        '
-        'PrintButton
-        '
-        Me.PrintButton.Location = New System.Drawing.Point(1896, 2)
-        Me.PrintButton.Size = New System.Drawing.Size(90, 28)
-        Me.PrintButton.Name = "PrintButton"
-        '
-        'ProcKeyword
-        '
-        Me.ProcKeyword.Location = New System.Drawing.Point(1990, 2)
-        Me.ProcKeyword.Size = New System.Drawing.Size(160, 24)
-        Me.ProcKeyword.Name = "ProcKeyword"
-        '
-        'SaveButton
-        '
-        Me.SaveButton.Location = New System.Drawing.Point(2258, 2)
-        Me.SaveButton.Size = New System.Drawing.Size(90, 28)
-        Me.SaveButton.Name = "SaveButton"
-        '
-        'SecondaryFocusControl
-        '
-        Me.SecondaryFocusControl.Location = New System.Drawing.Point(2352, 2)
-        Me.SecondaryFocusControl.Size = New System.Drawing.Size(100, 28)
-        Me.SecondaryFocusControl.Name = "SecondaryFocusControl"
         '
         'TV1
         '
         Me.TV1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TV1.Name = "TV1"
         '
-        'TreeView1
+        'MainTopPnl: the procedure lists' drop-downs, the search box and the list styles
         '
-        Me.TreeView1.Location = New System.Drawing.Point(2456, 2)
-        Me.TreeView1.Size = New System.Drawing.Size(100, 28)
-        Me.TreeView1.Name = "TreeView1"
+        Me.MainTopPnl.Dock = System.Windows.Forms.DockStyle.Top
+        Me.MainTopPnl.Height = 68
+        Me.MainTopPnl.Name = "MainTopPnl"
+        Me.MainTopPnl.Controls.AddRange(New System.Windows.Forms.Control() {Me.FavoritesButton, Me.RecentButton, Me.CurrentButton, Me.CboNavigateCats, Me.btnTextSearch, Me.cmdBack, Me.cmdFwd, Me.cmdCurrents, Me.ActionButton})
         '
-        'btnCategories
+        'FavoritesButton
         '
-        Me.btnCategories.Location = New System.Drawing.Point(2560, 2)
-        Me.btnCategories.Size = New System.Drawing.Size(90, 28)
-        Me.btnCategories.Name = "btnCategories"
+        Me.FavoritesButton.Location = New System.Drawing.Point(4, 4)
+        Me.FavoritesButton.Size = New System.Drawing.Size(90, 28)
+        Me.FavoritesButton.Name = "FavoritesButton"
+        Me.FavoritesButton.Text = "Favorites"
+        Me.FavoritesButton.ContextMenuStrip = Me.FavoritesList
         '
-        'btnFavorites
+        'RecentButton
         '
-        Me.btnFavorites.Location = New System.Drawing.Point(2654, 2)
-        Me.btnFavorites.Size = New System.Drawing.Size(90, 28)
-        Me.btnFavorites.Name = "btnFavorites"
+        Me.RecentButton.Location = New System.Drawing.Point(98, 4)
+        Me.RecentButton.Size = New System.Drawing.Size(90, 28)
+        Me.RecentButton.Name = "RecentButton"
+        Me.RecentButton.Text = "Recent"
+        Me.RecentButton.ContextMenuStrip = Me.RecentList
+        '
+        'CurrentButton
+        '
+        Me.CurrentButton.Location = New System.Drawing.Point(192, 4)
+        Me.CurrentButton.Size = New System.Drawing.Size(90, 28)
+        Me.CurrentButton.Name = "CurrentButton"
+        Me.CurrentButton.Text = "Current"
+        Me.CurrentButton.ContextMenuStrip = Me.CurrentsList
+        '
+        'CboNavigateCats
+        '
+        Me.CboNavigateCats.Location = New System.Drawing.Point(290, 6)
+        Me.CboNavigateCats.Size = New System.Drawing.Size(220, 24)
+        Me.CboNavigateCats.Name = "CboNavigateCats"
         '
         'btnTextSearch
         '
-        Me.btnTextSearch.Location = New System.Drawing.Point(2748, 2)
-        Me.btnTextSearch.Size = New System.Drawing.Size(90, 28)
+        Me.btnTextSearch.Location = New System.Drawing.Point(514, 4)
+        Me.btnTextSearch.Size = New System.Drawing.Size(80, 28)
         Me.btnTextSearch.Name = "btnTextSearch"
-        '
-        'cmbSearch
-        '
-        Me.cmbSearch.Location = New System.Drawing.Point(2842, 2)
-        Me.cmbSearch.Size = New System.Drawing.Size(160, 24)
-        Me.cmbSearch.Name = "cmbSearch"
+        Me.btnTextSearch.Text = "Search"
         '
         'cmdBack
         '
-        Me.cmdBack.Location = New System.Drawing.Point(3006, 2)
-        Me.cmdBack.Size = New System.Drawing.Size(90, 28)
+        Me.cmdBack.Location = New System.Drawing.Point(4, 36)
+        Me.cmdBack.Size = New System.Drawing.Size(80, 28)
         Me.cmdBack.Name = "cmdBack"
-        '
-        'cmdCurrents
-        '
-        Me.cmdCurrents.Location = New System.Drawing.Point(3100, 2)
-        Me.cmdCurrents.Size = New System.Drawing.Size(90, 28)
-        Me.cmdCurrents.Name = "cmdCurrents"
+        Me.cmdBack.Text = "List"
         '
         'cmdFwd
         '
-        Me.cmdFwd.Location = New System.Drawing.Point(3194, 2)
-        Me.cmdFwd.Size = New System.Drawing.Size(90, 28)
+        Me.cmdFwd.Location = New System.Drawing.Point(88, 36)
+        Me.cmdFwd.Size = New System.Drawing.Size(80, 28)
         Me.cmdFwd.Name = "cmdFwd"
+        Me.cmdFwd.Text = "Tiles"
         '
-        'AboutButton
+        'cmdCurrents
         '
-        Me.AboutButton.Location = New System.Drawing.Point(3288, 2)
-        Me.AboutButton.Size = New System.Drawing.Size(90, 28)
-        Me.AboutButton.Name = "AboutButton"
+        Me.cmdCurrents.Location = New System.Drawing.Point(172, 36)
+        Me.cmdCurrents.Size = New System.Drawing.Size(80, 28)
+        Me.cmdCurrents.Name = "cmdCurrents"
+        Me.cmdCurrents.Text = "Icons"
         '
         'ActionButton
         '
-        Me.ActionButton.Location = New System.Drawing.Point(3382, 2)
+        Me.ActionButton.Location = New System.Drawing.Point(256, 36)
         Me.ActionButton.Size = New System.Drawing.Size(90, 28)
         Me.ActionButton.Name = "ActionButton"
+        Me.ActionButton.Text = "Tool Bar"
         '
-        'CancelButton
+        'ContentPanel: the tool bar
         '
-        Me.CancelButton.Location = New System.Drawing.Point(3476, 2)
-        Me.CancelButton.Size = New System.Drawing.Size(90, 28)
-        Me.CancelButton.Name = "CancelButton"
+        Me.ContentPanel.Dock = System.Windows.Forms.DockStyle.Top
+        Me.ContentPanel.Height = 36
+        Me.ContentPanel.Name = "ContentPanel"
+        Me.ContentPanel.Controls.AddRange(New System.Windows.Forms.Control() {Me.PrintButton, Me.SaveButton, Me.CloseButton, Me.SecondaryButton, Me.OkButton, Me.FifthButton, Me.TertiaryButton})
         '
-        'ClickButtonB
+        'PrintButton
         '
-        Me.ClickButtonB.Location = New System.Drawing.Point(3570, 2)
-        Me.ClickButtonB.Size = New System.Drawing.Size(90, 28)
-        Me.ClickButtonB.Name = "ClickButtonB"
+        Me.PrintButton.Location = New System.Drawing.Point(4, 4)
+        Me.PrintButton.Size = New System.Drawing.Size(90, 28)
+        Me.PrintButton.Name = "PrintButton"
+        Me.PrintButton.Text = "Output"
         '
-        'FifthButton
+        'SaveButton
         '
-        Me.FifthButton.Location = New System.Drawing.Point(3664, 2)
-        Me.FifthButton.Size = New System.Drawing.Size(90, 28)
-        Me.FifthButton.Name = "FifthButton"
+        Me.SaveButton.Location = New System.Drawing.Point(98, 4)
+        Me.SaveButton.Size = New System.Drawing.Size(90, 28)
+        Me.SaveButton.Name = "SaveButton"
+        Me.SaveButton.Text = "Gallery"
         '
-        'HomeButton
+        'CloseButton
         '
-        Me.HomeButton.Location = New System.Drawing.Point(3758, 2)
-        Me.HomeButton.Size = New System.Drawing.Size(90, 28)
-        Me.HomeButton.Name = "HomeButton"
-        '
-        'NewButton
-        '
-        Me.NewButton.Location = New System.Drawing.Point(3852, 2)
-        Me.NewButton.Size = New System.Drawing.Size(90, 28)
-        Me.NewButton.Name = "NewButton"
-        '
-        'OkButton
-        '
-        Me.OkButton.Location = New System.Drawing.Point(3946, 2)
-        Me.OkButton.Size = New System.Drawing.Size(90, 28)
-        Me.OkButton.Name = "OkButton"
-        '
-        'OpenButton
-        '
-        Me.OpenButton.Location = New System.Drawing.Point(4040, 2)
-        Me.OpenButton.Size = New System.Drawing.Size(90, 28)
-        Me.OpenButton.Name = "OpenButton"
+        Me.CloseButton.Location = New System.Drawing.Point(192, 4)
+        Me.CloseButton.Size = New System.Drawing.Size(90, 28)
+        Me.CloseButton.Name = "CloseButton"
+        Me.CloseButton.Text = "Data"
         '
         'SecondaryButton
         '
-        Me.SecondaryButton.Location = New System.Drawing.Point(4134, 2)
+        Me.SecondaryButton.Location = New System.Drawing.Point(286, 4)
         Me.SecondaryButton.Size = New System.Drawing.Size(90, 28)
         Me.SecondaryButton.Name = "SecondaryButton"
+        Me.SecondaryButton.Text = "Help"
         '
-        'SidePanel
+        'OkButton
         '
-        Me.SidePanel.Location = New System.Drawing.Point(4228, 2)
-        Me.SidePanel.Size = New System.Drawing.Size(100, 28)
-        Me.SidePanel.Name = "SidePanel"
+        Me.OkButton.Location = New System.Drawing.Point(380, 4)
+        Me.OkButton.Size = New System.Drawing.Size(90, 28)
+        Me.OkButton.Name = "OkButton"
+        Me.OkButton.Text = "Support"
+        '
+        'FifthButton
+        '
+        Me.FifthButton.Location = New System.Drawing.Point(474, 4)
+        Me.FifthButton.Size = New System.Drawing.Size(90, 28)
+        Me.FifthButton.Name = "FifthButton"
+        Me.FifthButton.Text = "Purchase"
         '
         'TertiaryButton
         '
-        Me.TertiaryButton.Location = New System.Drawing.Point(4332, 2)
+        Me.TertiaryButton.Location = New System.Drawing.Point(568, 4)
         Me.TertiaryButton.Size = New System.Drawing.Size(90, 28)
         Me.TertiaryButton.Name = "TertiaryButton"
-        Me.MainTopPnl.Controls.Add(Me.Panel2)
-        Me.MainTopPnl.Controls.Add(Me.FavoritesButton)
-        Me.MainTopPnl.Controls.Add(Me.RecentButton)
-        Me.MainTopPnl.Controls.Add(Me.CurrentButton)
-        Me.MainTopPnl.Controls.Add(Me.ButtonFiller)
-        Me.MainTopPnl.Controls.Add(Me.CboNavigateCats)
-        Me.MainTopPnl.Controls.Add(Me.CloseButton)
-        Me.MainTopPnl.Controls.Add(Me.ContactButton1)
-        Me.MainTopPnl.Controls.Add(Me.ContactButton2)
-        Me.MainTopPnl.Controls.Add(Me.ContactButton3)
-        Me.MainTopPnl.Controls.Add(Me.FilterLbl)
-        Me.MainTopPnl.Controls.Add(Me.GuideButton1)
-        Me.MainTopPnl.Controls.Add(Me.GuideButton2)
-        Me.ContentPanel.Controls.Add(Me.ListPanel)
+        Me.TertiaryButton.Text = "Feedback"
+        '
+        'ListPanel: the procedures of the chosen list
+        '
+        Me.ListPanel.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.ListPanel.Name = "ListPanel"
         Me.ListPanel.Controls.Add(Me.MainButtonStrip)
         Me.ListPanel.Controls.Add(Me.LinkLabel)
-        Me.MainTopPnl.Controls.Add(Me.PASSHelpLinkLbl)
-        Me.MainTopPnl.Controls.Add(Me.PrimaryFocusControl)
-        Me.MainTopPnl.Controls.Add(Me.PrintButton)
-        Me.MainTopPnl.Controls.Add(Me.ProcKeyword)
-        Me.MainTopPnl.Controls.Add(Me.SaveButton)
-        Me.MainTopPnl.Controls.Add(Me.SecondaryFocusControl)
-        Me.MainTopPnl.Controls.Add(Me.TreeView1)
-        Me.MainTopPnl.Controls.Add(Me.btnCategories)
-        Me.MainTopPnl.Controls.Add(Me.btnFavorites)
-        Me.MainTopPnl.Controls.Add(Me.btnTextSearch)
-        Me.MainTopPnl.Controls.Add(Me.cmbSearch)
-        Me.MainTopPnl.Controls.Add(Me.cmdBack)
-        Me.MainTopPnl.Controls.Add(Me.cmdCurrents)
-        Me.MainTopPnl.Controls.Add(Me.cmdFwd)
-        Me.MainTopPnl.Controls.Add(Me.AboutButton)
-        Me.MainTopPnl.Controls.Add(Me.ActionButton)
-        Me.MainTopPnl.Controls.Add(Me.CancelButton)
-        Me.MainTopPnl.Controls.Add(Me.ClickButtonB)
-        Me.MainTopPnl.Controls.Add(Me.FifthButton)
-        Me.MainTopPnl.Controls.Add(Me.HomeButton)
-        Me.MainTopPnl.Controls.Add(Me.NewButton)
-        Me.MainTopPnl.Controls.Add(Me.OkButton)
-        Me.MainTopPnl.Controls.Add(Me.OpenButton)
-        Me.MainTopPnl.Controls.Add(Me.SecondaryButton)
-        Me.MainTopPnl.Controls.Add(Me.SidePanel)
-        Me.MainTopPnl.Controls.Add(Me.TertiaryButton)
+        Me.MainButtonStrip.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.MainButtonStrip.AutoScroll = True
+        Me.MainButtonStrip.Name = "MainButtonStrip"
+        Me.LinkLabel.Dock = System.Windows.Forms.DockStyle.Top
+        Me.LinkLabel.Name = "LinkLabel"
+        '
+        'The list buttons' patterns, which the code copies, and controls no window shows
+        '
         Me.ButtonFiller.ContextMenuStrip = Me.ContextMenuStripLeftButtons
-        Me.ButtonFiller.Visible = False
+        Me.ButtonFiller.Size = New System.Drawing.Size(90, 28)
+        Me.btnFavorites.Size = New System.Drawing.Size(90, 28)
+        Me.btnCategories.Size = New System.Drawing.Size(90, 28)
         '
         'PassForm
         '

@@ -119,6 +119,12 @@ Module MenuSetup
         Call DocumentMaintenance.RegisterMenu(DocumentMaintenance.MenuGroup.Primary, d, True)
         Call DocumentMaintenance.RegisterMenu(DocumentMaintenance.MenuGroup.Secondary, d, True)
         Call DocumentMaintenance.RegisterMenu(DocumentMaintenance.MenuGroup.Tertiary, d, True)
+        ' The drop-down buttons' handlers below open the entries of the main window's lists, which
+        ' are kept filled as every window's.
+        For Each group As DocumentMaintenance.MenuGroup In [Enum].GetValues(GetType(DocumentMaintenance.MenuGroup))
+            Call DocumentMaintenance.RegisterMenu(group, AppContext.ActiveDocument.GridWindow, True)
+        Next
+        DocumentMaintenance.FinishMenus(AppContext.ActiveDocument.GridWindow)
 
         DocumentMaintenance.FinishMenus(d)
 

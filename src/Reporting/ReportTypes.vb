@@ -138,7 +138,6 @@ Partial Module ReportTypes
         Public ItemCount As Integer
         Public ItemIndex As Integer
         Public ItemSubType As Integer
-        Public ItemType As Integer
         Public Key As String
         Public Keyword As String
         Public Kind As Integer
@@ -508,6 +507,11 @@ Partial Module ReportTypes
             End Get
         End Property
         Public ReadOnly Property ObjectType As Integer
+            Get
+                Return TypeCode
+            End Get
+        End Property
+        Public ReadOnly Property ItemType As Integer
             Get
                 Return TypeCode
             End Get

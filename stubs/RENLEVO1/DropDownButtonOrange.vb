@@ -5,7 +5,8 @@ Namespace RENLEVO1
 
     ''' <summary>
     ''' An orange button that drops down its ContextMenuStrip when clicked. Click is raised once an
-    ''' entry is chosen, with SelectedIndex set to it, or at once with -1 when the menu is empty.
+    ''' entry is chosen, with SelectedIndex set to it; with no entry to drop down, a click does
+    ''' nothing (the program's handlers index their lists with it).
     ''' </summary>
     Public Class DropDownButtonOrange
         Inherits ButtonOrange
@@ -17,11 +18,7 @@ Namespace RENLEVO1
 
         Protected Overrides Sub OnClick(ByVal e As EventArgs)
             Dim menu As ContextMenuStrip = ContextMenuStrip
-            If menu Is Nothing OrElse menu.Items.Count = 0 Then
-                _SelectedIndex = -1
-                MyBase.OnClick(e)
-                Return
-            End If
+            If menu Is Nothing OrElse menu.Items.Count = 0 Then Return
             ' The menu may serve other buttons too, so this one listens only while it shows it.
             _menu = menu
             For Each entry As ToolStripItem In menu.Items
