@@ -618,9 +618,9 @@ Partial Class GridForm
     Friend WithEvents StatusStrip1 As System.Windows.Forms.StatusStrip
     Friend WithEvents StatusLabel_Comments As System.Windows.Forms.ToolStripStatusLabel
     Friend WithEvents StatusLabel_FilterApplied As System.Windows.Forms.ToolStripStatusLabel
-    Friend WithEvents RecentList As System.Windows.Forms.ContextMenuStrip
-    Friend WithEvents FavoritesList As System.Windows.Forms.ContextMenuStrip
-    Friend WithEvents CurrentsList As System.Windows.Forms.ContextMenuStrip
+    Public WithEvents RecentList As System.Windows.Forms.ContextMenuStrip
+    Public WithEvents FavoritesList As System.Windows.Forms.ContextMenuStrip
+    Public WithEvents CurrentsList As System.Windows.Forms.ContextMenuStrip
     Friend WithEvents Menu_File As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents Menu_File_Exit As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents Menu_File_Import As System.Windows.Forms.ToolStripMenuItem

@@ -102,7 +102,9 @@ Module DocumentMaintenance
             If id > 0 And id <= ReportSettings.ProcCount Then
                 Dim item As New ToolStripMenuItem(ReportSettings.Procs(id).Title)
                 item.Tag = id
-                AddHandler item.Click, AddressOf MenuSetup.HandleProcMenuClick
+                ' The main window's entries open their procedure. The other windows' lists are what
+                ' their drop-down buttons show, whose handlers click the main window's entry there.
+                If window Is AppContext.ActiveDocument.GridWindow Then AddHandler item.Click, AddressOf MenuSetup.HandleProcMenuClick
                 list.Items.Add(item)
             End If
         Next

@@ -22,11 +22,7 @@ Public Class MultivariateTests
             panel.GetAboutMenu().PerformClick()
         End Using
         panel.Close()
-        Dim path As String = IO.Path.GetTempFileName()
-        ReportSettings.EditorHost.textControl1.Save(path, TXTextControl.StreamType.PlainText)
-        Dim text As String = IO.File.ReadAllText(path)
-        IO.File.Delete(path)
-        Return text
+        Return ReportRun.ReportText()
     End Function
 
     Private Shared Sub Uncheck(ByVal panel As FENBEFEN.PanelFrm, ParamArray boxes() As Integer)

@@ -33,6 +33,11 @@ Friend Module ReportRun
                 run(panel)
             End Using
         End Using
+        Return ReportText()
+    End Function
+
+    ''' <summary>The text of the report window's document.</summary>
+    Function ReportText() As String
         Dim path As String = IO.Path.GetTempFileName()
         ReportSettings.EditorHost.textControl1.Save(path, TXTextControl.StreamType.PlainText)
         Dim text As String = IO.File.ReadAllText(path)

@@ -1,0 +1,121 @@
+Imports Reporting
+
+''' <summary>
+''' The navigator's and the procedure panel's own controls, used as a user does: the search, the
+''' procedure lists' drop-downs, the tool bar and menus, the panel's Run and its graph buttons.
+''' </summary>
+Public Class NavigatorTests
+
+    Private Shared Function Navigator() As FENBEFEN.PassForm
+        MenuSetup.ShowPassForm()
+        Return AppContext.ActiveDocument.PassWindow
+    End Function
+
+    ''' <summary>Opens the correlation matrix procedure (56) from the navigator's menu item.</summary>
+    Private Shared Function OpenPanel(ByVal nav As FENBEFEN.PassForm) As FENBEFEN.PanelFrm
+        nav.P_056_CorrMat_1.PerformClick()
+        Return ReportSettings.PanelForms(56)
+    End Function
+
+    ''' <summary>Chooses the list entry of procedure id from a drop-down button.</summary>
+    Private Shared Sub Choose(ByVal button As Button, ByVal id As Integer)
+        button.PerformClick()
+        button.ContextMenuStrip.Items.Cast(Of ToolStripItem)().First(Function(i) CInt(i.Tag) = id).PerformClick()
+    End Sub
+
+    ''' <summary>The type of the modal window that action shows, which is closed.</summary>
+    Private Shared Function ModalShownBy(ByVal action As Action) As String
+        Dim shown As String = Nothing
+        Using closer As New Timer With {.Interval = 300}
+            AddHandler closer.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList().ForEach(Sub(f)
+                                                                                                                         shown = f.GetType().Name
+                                                                                                                         f.Close()
+                                                                                                                     End Sub)
+            closer.Start()
+            action()
+        End Using
+        Return shown
+    End Function
+
+    <Fact>
+    Public Sub SearchButtonListsTheProceduresThatMatch()
+        Dim nav As FENBEFEN.PassForm = Navigator()
+        nav.CboNavigateCats.Text = "Corr"
+        nav.btnTextSearch.PerformClick()
+        Assert.Equal(8, nav.MainButtonStrip.Controls.Count)
+    End Sub
+
+    ''' <summary>
+    ''' View > Tool Bar hides the tool bar and its button shows it again; the tool bar's Data button
+    ''' brings up the main window through the Window menu.
+    ''' </summary>
+    <Fact>
+    Public Sub ToolBarAndItsMenuAct()
+        Dim nav As FENBEFEN.PassForm = Navigator()
+        Dim shown As Boolean = nav.ContentPanel.Visible
+        nav.Menu_View_ToolBar.PerformClick()
+        Assert.NotEqual(shown, nav.ContentPanel.Visible)
+        nav.ActionButton.PerformClick()
+        Assert.Equal(shown, nav.ContentPanel.Visible)
+        AppContext.ActiveDocument.MainForm.Hide()
+        nav.CloseButton.PerformClick()
+        Assert.True(AppContext.ActiveDocument.MainForm.Visible)
+    End Sub
+
+    ''' <summary>Pearson's r of (1, 2, 3, 4) and (2, 1, 4, 3) is 0.6; the run puts 56 in the recent list.</summary>
+    <Fact>
+    Public Sub GreenButtonRunsThePanelAndRecentBringsItBack()
+        ReportRun.TypeRows({({"1", "2"}), ({"2", "1"}), ({"3", "4"}), ({"4", "3"})})
+        Dim nav As FENBEFEN.PassForm = Navigator()
+        Dim panel As FENBEFEN.PanelFrm = OpenPanel(nav)
+        panel.Textbox1(1).Text = "1 2"
+        For Each hidden As Integer In {2, 9, 10}
+            panel.Textbox1(hidden).Text = ""
+        Next
+        ' The green button lies free of the drop-downs, the Run item on the menu bar.
+        Assert.False(panel.GetGreenButton().Bounds.IntersectsWith(panel.RecentButton.Bounds))
+        Assert.Equal(ToolStripItemPlacement.Main, panel.GetAboutMenu().Placement)
+        panel.GetGreenButton().PerformClick()
+        ReportRun.AssertShows(ReportRun.ReportText(), 0.6, 0.0000001)
+        panel.Hide()
+        Choose(nav.RecentButton, 56)
+        Assert.True(panel.Visible)
+    End Sub
+
+    ''' <summary>The favourites (56 added with its panel's button) and current panels, chosen from the navigator and from another panel.</summary>
+    <Fact>
+    Public Sub FavoritesAndCurrentDropDownsBringBackThePanel()
+        Dim nav As FENBEFEN.PassForm = Navigator()
+        Dim panel As FENBEFEN.PanelFrm = OpenPanel(nav)
+        ' The panel's Add to Favorites button.
+        panel.GetCancelButton().PerformClick()
+        nav.P_045_CorrespondenceAnalysis.PerformClick()
+        For Each button As Button In {nav.FavoritesButton, nav.CurrentButton, ReportSettings.PanelForms(45).CurrentButton}
+            panel.Hide()
+            Choose(button, 56)
+            Assert.True(panel.Visible)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub PanelWindowAndHelpMenusAct()
+        Dim nav As FENBEFEN.PassForm = Navigator()
+        Dim panel As FENBEFEN.PanelFrm = OpenPanel(nav)
+        nav.Hide()
+        panel.Menu_Window_PASSHome.PerformClick()
+        Assert.True(nav.Visible)
+        Assert.Equal("AboutWindow", ModalShownBy(Sub() panel.Menu_Help_About.PerformClick()))
+    End Sub
+
+    ''' <summary>Correspondence analysis (45) has a scatter plot button, which opens the scatter plot window.</summary>
+    <Fact>
+    Public Sub GraphButtonOpensItsChartWindow()
+        Navigator().P_045_CorrespondenceAnalysis.PerformClick()
+        Dim panel As FENBEFEN.PanelFrm = ReportSettings.PanelForms(45)
+        Dim plot As Button = panel.Button1(24)
+        panel.TabButton_MouseDown(panel.TabButton1(panel.ControlDefs(24).TabNumber + 1), New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+        Assert.True(plot.Width >= 16 And plot.Height >= 16)
+        Assert.Equal("ScatterPlotFrm1", ModalShownBy(Sub() plot.PerformClick()))
+    End Sub
+
+End Class
