@@ -7015,7 +7015,7 @@ Partial Public NotInheritable Class PanelFrm
         'Menu_Window_PASSHome
         '
         Me.Menu_Window_PASSHome.Name = "Menu_Window_PASSHome"
-        Me.Menu_Window_PASSHome.Text = "PASS Home"
+        Me.Menu_Window_PASSHome.Text = "Home"
         '
         'Menu_Window_Output
         '

@@ -1551,7 +1551,7 @@ Partial Public NotInheritable Class PassForm
         'Menu_Window_PASSHome
         '
         Me.Menu_Window_PASSHome.Name = "Menu_Window_PASSHome"
-        Me.Menu_Window_PASSHome.Text = "PASS Home"
+        Me.Menu_Window_PASSHome.Text = "Home"
         '
         'Menu_Help_ContactUs
         '
@@ -6656,7 +6656,7 @@ Partial Public NotInheritable Class PassForm
         'Menu_Help_PASSHomeHelp
         '
         Me.Menu_Help_PASSHomeHelp.Name = "Menu_Help_PASSHomeHelp"
-        Me.Menu_Help_PASSHomeHelp.Text = "PASS Home Help"
+        Me.Menu_Help_PASSHomeHelp.Text = "Home Help"
         '
         'Menu_Help_Support
         '
