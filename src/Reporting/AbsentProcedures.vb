@@ -81,13 +81,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 24.</summary>
-    Friend NotInheritable Class RunsTestReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (RunsTestReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 29.</summary>
     Friend NotInheritable Class CodeTableReport
         Friend Sub BuildTable(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -222,73 +215,10 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 63.</summary>
-    Friend NotInheritable Class ChartBuilder5
-        Friend Sub RenderReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ChartBuilder5) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 70.</summary>
-    Friend NotInheritable Class ReportBuilder16
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder16) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedures 74, 76, 79, 82, 88, 110, 111, 112, 113, 114, 115, 116, 117, 176, 391, 392.</summary>
-    Friend NotInheritable Class AnovaReport
-        Friend Sub RunAnalysis(ByVal formType As FENBEFEN.Enums._FormType, ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (AnovaReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 75.</summary>
-    Friend NotInheritable Class ContourPlotter
-        Friend Sub PlotContour(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ContourPlotter) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 78.</summary>
-    Friend NotInheritable Class TrendTestReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (TrendTestReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 81.</summary>
-    Friend NotInheritable Class RankReportWriter
-        Friend Sub WriteReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (RankReportWriter) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 83.</summary>
-    Friend NotInheritable Class ScatterPlotReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ScatterPlotReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 84.</summary>
     Friend NotInheritable Class ReportBuilder3
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder3) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedures 87, 109, 118, 119.</summary>
-    Friend NotInheritable Class BoxPlotExporter
-        Friend Sub BuildBoxPlot(ByVal formType As FENBEFEN.Enums._FormType, ByVal formOption As ReportWriter4.FormOption, ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (BoxPlotExporter) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 89.</summary>
-    Friend NotInheritable Class EquivalenceReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (EquivalenceReport) is not in this build")
         End Sub
     End Class
 
@@ -327,20 +257,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 100.</summary>
-    Friend NotInheritable Class WeibullReport
-        Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (WeibullReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 101.</summary>
-    Friend NotInheritable Class WeibullReportBuilder2
-        Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (WeibullReportBuilder2) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 104.</summary>
     Friend NotInheritable Class ReportBuilder29
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -352,13 +268,6 @@ Namespace Reporting
     Friend NotInheritable Class ReportBuilder7
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder7) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 106.</summary>
-    Friend NotInheritable Class LowerLimitReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (LowerLimitReport) is not in this build")
         End Sub
     End Class
 
@@ -376,45 +285,10 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 120.</summary>
-    Friend NotInheritable Class MosaicPlotData
-        Friend Sub Generate(ByVal formType As FENBEFEN.Enums._FormType, ByVal formOption As ReportWriter4.FormOption, ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (MosaicPlotData) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 121.</summary>
-    Friend NotInheritable Class RegressionReport
-        Friend Sub Analyze(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (RegressionReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 136.</summary>
     Friend NotInheritable Class SalesComparisonCalculator
         Friend Sub GenerateReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (SalesComparisonCalculator) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 147.</summary>
-    Friend NotInheritable Class ReportBuilder
-        Friend Sub GenerateReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 150.</summary>
-    Friend NotInheritable Class SurvivalReportBuilder
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (SurvivalReportBuilder) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 151.</summary>
-    Friend NotInheritable Class ReportWriter2
-        Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportWriter2) is not in this build")
         End Sub
     End Class
 
@@ -432,38 +306,10 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 165.</summary>
-    Friend NotInheritable Class OptimizationReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (OptimizationReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 173.</summary>
-    Friend NotInheritable Class FrontierReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (FrontierReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 175.</summary>
-    Friend NotInheritable Class OriginRegressionReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (OriginRegressionReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 177.</summary>
     Friend NotInheritable Class FitReportBuilder
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (FitReportBuilder) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 181.</summary>
-    Friend NotInheritable Class PlotDataBuilder2
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (PlotDataBuilder2) is not in this build")
         End Sub
     End Class
 
@@ -478,20 +324,6 @@ Namespace Reporting
     Friend NotInheritable Class BudgetAllocationReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (BudgetAllocationReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 186.</summary>
-    Friend NotInheritable Class ReportBuilder2
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder2) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 187.</summary>
-    Friend NotInheritable Class XbarReportWriter
-        Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (XbarReportWriter) is not in this build")
         End Sub
     End Class
 
@@ -513,20 +345,6 @@ Namespace Reporting
     Friend NotInheritable Class OrdinalRegressionReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (OrdinalRegressionReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 262.</summary>
-    Friend NotInheritable Class SurvivalTableBuilder
-        Friend Sub LoadSurvivalReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (SurvivalTableBuilder) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 263.</summary>
-    Friend NotInheritable Class SurvivalReportWriter
-        Friend Sub WriteReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (SurvivalReportWriter) is not in this build")
         End Sub
     End Class
 
@@ -579,13 +397,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 305.</summary>
-    Friend NotInheritable Class ItemAnalysisReport
-        Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ItemAnalysisReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedures 309, 310, 314, 315.</summary>
     Friend NotInheritable Class BoxPlotLabelledExporter
         Friend Sub BuildChart(ByVal formType As FENBEFEN.Enums._FormType, ByVal formOption As ReportWriter4.FormOption, ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -593,52 +404,10 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 317.</summary>
-    Friend NotInheritable Class RateReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (RateReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 333.</summary>
-    Friend NotInheritable Class ProportionColumnReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ProportionColumnReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedures 340, 341, 342, 343, 344, 345, 346, 347, 348.</summary>
     Friend NotInheritable Class PrecisionReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (PrecisionReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 375.</summary>
-    Friend NotInheritable Class PowerCalculator
-        Friend Sub Calculate(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (PowerCalculator) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 376.</summary>
-    Friend NotInheritable Class InflatedPoissonReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (InflatedPoissonReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedures 387, 388.</summary>
-    Friend NotInheritable Class CoincidenceReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (CoincidenceReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 16: the class is here, its entry is not.</summary>
-    Partial Class TestReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (TestReport) is not in this build")
         End Sub
     End Class
 
@@ -653,13 +422,6 @@ Namespace Reporting
     Partial Class SampleBuffer
         Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (SampleBuffer) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 180: the class is here, its entry is not.</summary>
-    Partial Class PlotBuilder
-        Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (PlotBuilder) is not in this build")
         End Sub
     End Class
 

@@ -6,15 +6,44 @@ Namespace Reporting
         Public Sub BuildPage(ByRef recordType As Integer, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
             Select Case recordType
                 Case 181
-                    Throw New NotImplementedException("layout 181 (PageLayouts) is not in this build")
+                    CommentRecordParser.BuildMetaAnalysis(recordType, text, count, lines, calculator)
                 Case 182
                     Throw New NotImplementedException("layout 182 (PageLayouts) is not in this build")
                 Case 184
                     Throw New NotImplementedException("layout 184 (PageLayouts) is not in this build")
                 Case 186
-                    Throw New NotImplementedException("layout 186 (PageLayouts) is not in this build")
+                    ' Tolerance intervals: the cells ReportBuilder2 reads.
+                    text = "Variables"
+                    count = 8
+                    ReDim lines(count)
+                    With calculator
+                        .Push(160, 200)
+                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400)
+                        lines(3) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Proportion covered", "0.9", 0, 0, 110)
+                        lines(4) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Confidence", "0.95", 0, 0, 110)
+                        lines(8) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Decimals", "4", 0, 0, 110)
+                        .Push(110, 110)
+                        lines(5) = .BuildCheckBox("Normal, two-sided", 1, 0)
+                        lines(6) = .BuildCheckBox("Normal, one-sided", 1, 0)
+                        lines(7) = .BuildCheckBox("Distribution-free", 1, 0)
+                    End With
                 Case 187
-                    Throw New NotImplementedException("layout 187 (PageLayouts) is not in this build")
+                    ' Levey-Jennings chart: the cells XbarReportWriter reads.
+                    text = "Variables"
+                    count = 14
+                    ReDim lines(count)
+                    With calculator
+                        .Push(160, 200)
+                        lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Control variable", "", 0)
+                        lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Run label variable", "", 0)
+                        lines(3) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Target mean", "", 0, 0, 110)
+                        lines(4) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Target SD", "", 0, 0, 110)
+                        .Push(110, 110)
+                        lines(10) = .BuildCheckBox("Summary", 1, 0)
+                        lines(11) = .BuildCheckBox("Runs", 1, 0)
+                        lines(12) = .BuildCheckBox("Chart", 1, 0)
+                        lines(13) = .QualityControlPlotCommand(DensityPlotTypes.PlotLineStyles.Individuals, 14, lines)
+                    End With
             End Select
         End Sub
     End Module
