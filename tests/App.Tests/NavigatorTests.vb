@@ -11,10 +11,10 @@ Public Class NavigatorTests
         Return AppContext.ActiveDocument.PassWindow
     End Function
 
-    ''' <summary>Opens the correlation matrix procedure (56) from the navigator's menu item.</summary>
-    Private Shared Function OpenPanel(ByVal nav As FENBEFEN.PassForm) As FENBEFEN.PanelFrm
-        nav.P_056_CorrMat_1.PerformClick()
-        Return ReportSettings.PanelForms(56)
+    ''' <summary>Opens procedure id's panel from its navigator menu item (a message it shows is closed).</summary>
+    Private Shared Function OpenPanel(ByVal item As ToolStripMenuItem, ByVal id As Integer) As FENBEFEN.PanelFrm
+        ModalShownBy(Sub() item.PerformClick())
+        Return ReportSettings.PanelForms(id)
     End Function
 
     ''' <summary>Chooses the list entry of procedure id from a drop-down button.</summary>
@@ -67,7 +67,7 @@ Public Class NavigatorTests
     Public Sub GreenButtonRunsThePanelAndRecentBringsItBack()
         ReportRun.TypeRows({({"1", "2"}), ({"2", "1"}), ({"3", "4"}), ({"4", "3"})})
         Dim nav As FENBEFEN.PassForm = Navigator()
-        Dim panel As FENBEFEN.PanelFrm = OpenPanel(nav)
+        Dim panel As FENBEFEN.PanelFrm = OpenPanel(nav.P_056_CorrMat_1, 56)
         panel.Textbox1(1).Text = "1 2"
         For Each hidden As Integer In {2, 9, 10}
             panel.Textbox1(hidden).Text = ""
@@ -75,7 +75,7 @@ Public Class NavigatorTests
         ' The green button lies free of the drop-downs, the Run item on the menu bar.
         Assert.False(panel.GetGreenButton().Bounds.IntersectsWith(panel.RecentButton.Bounds))
         Assert.Equal(ToolStripItemPlacement.Main, panel.GetAboutMenu().Placement)
-        panel.GetGreenButton().PerformClick()
+        ModalShownBy(Sub() panel.GetGreenButton().PerformClick())
         ReportRun.AssertShows(ReportRun.ReportText(), 0.6, 0.0000001)
         panel.Hide()
         Choose(nav.RecentButton, 56)
@@ -86,11 +86,10 @@ Public Class NavigatorTests
     <Fact>
     Public Sub FavoritesAndCurrentDropDownsBringBackThePanel()
         Dim nav As FENBEFEN.PassForm = Navigator()
-        Dim panel As FENBEFEN.PanelFrm = OpenPanel(nav)
+        Dim panel As FENBEFEN.PanelFrm = OpenPanel(nav.P_056_CorrMat_1, 56)
         ' The panel's Add to Favorites button.
         panel.GetCancelButton().PerformClick()
-        nav.P_045_CorrespondenceAnalysis.PerformClick()
-        For Each button As Button In {nav.FavoritesButton, nav.CurrentButton, ReportSettings.PanelForms(45).CurrentButton}
+        For Each button As Button In {nav.FavoritesButton, nav.CurrentButton, OpenPanel(nav.P_045_CorrespondenceAnalysis, 45).CurrentButton}
             panel.Hide()
             Choose(button, 56)
             Assert.True(panel.Visible)
@@ -100,7 +99,7 @@ Public Class NavigatorTests
     <Fact>
     Public Sub PanelWindowAndHelpMenusAct()
         Dim nav As FENBEFEN.PassForm = Navigator()
-        Dim panel As FENBEFEN.PanelFrm = OpenPanel(nav)
+        Dim panel As FENBEFEN.PanelFrm = OpenPanel(nav.P_056_CorrMat_1, 56)
         nav.Hide()
         panel.Menu_Window_PASSHome.PerformClick()
         Assert.True(nav.Visible)
@@ -110,8 +109,7 @@ Public Class NavigatorTests
     ''' <summary>Correspondence analysis (45) has a scatter plot button, which opens the scatter plot window.</summary>
     <Fact>
     Public Sub GraphButtonOpensItsChartWindow()
-        Navigator().P_045_CorrespondenceAnalysis.PerformClick()
-        Dim panel As FENBEFEN.PanelFrm = ReportSettings.PanelForms(45)
+        Dim panel As FENBEFEN.PanelFrm = OpenPanel(Navigator().P_045_CorrespondenceAnalysis, 45)
         Dim plot As Button = panel.Button1(24)
         panel.TabButton_MouseDown(panel.TabButton1(panel.ControlDefs(24).TabNumber + 1), New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
         Assert.True(plot.Width >= 16 And plot.Height >= 16)
