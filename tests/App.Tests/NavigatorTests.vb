@@ -80,6 +80,7 @@ Public Class NavigatorTests
         panel.Hide()
         Choose(nav.RecentButton, 56)
         Assert.True(panel.Visible)
+        panel.Close()
     End Sub
 
     ''' <summary>The favourites (56 added with its panel's button) and current panels, chosen from the navigator and from another panel.</summary>
@@ -89,11 +90,14 @@ Public Class NavigatorTests
         Dim panel As FENBEFEN.PanelFrm = OpenPanel(nav.P_056_CorrMat_1, 56)
         ' The panel's Add to Favorites button.
         panel.GetCancelButton().PerformClick()
-        For Each button As Button In {nav.FavoritesButton, nav.CurrentButton, OpenPanel(nav.P_045_CorrespondenceAnalysis, 45).CurrentButton}
+        Dim other As FENBEFEN.PanelFrm = OpenPanel(nav.P_045_CorrespondenceAnalysis, 45)
+        For Each button As Button In {nav.FavoritesButton, nav.CurrentButton, other.CurrentButton}
             panel.Hide()
             Choose(button, 56)
             Assert.True(panel.Visible)
         Next
+        other.Close()
+        panel.Close()
     End Sub
 
     <Fact>
@@ -104,6 +108,7 @@ Public Class NavigatorTests
         panel.Menu_Window_PASSHome.PerformClick()
         Assert.True(nav.Visible)
         Assert.Equal("AboutWindow", ModalShownBy(Sub() panel.Menu_Help_About.PerformClick()))
+        panel.Close()
     End Sub
 
     ''' <summary>Correspondence analysis (45) has a scatter plot button, which opens the scatter plot window.</summary>
@@ -114,6 +119,7 @@ Public Class NavigatorTests
         panel.TabButton_MouseDown(panel.TabButton1(panel.ControlDefs(24).TabNumber + 1), New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
         Assert.True(plot.Width >= 16 And plot.Height >= 16)
         Assert.Equal("ScatterPlotFrm1", ModalShownBy(Sub() plot.PerformClick()))
+        panel.Close()
     End Sub
 
 End Class
