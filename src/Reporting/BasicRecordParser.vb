@@ -8,7 +8,15 @@ Namespace Reporting
         Public Sub Parse(ByRef recordType As Integer, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
             Select Case recordType
                 Case 1
-                    Throw New NotImplementedException("layout 1 (BasicRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 3
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Responses", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(2) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Factors", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                    End With
                 Case 2
                     text = "Variables" & StringTable.GetString(233995) & "Reports" & StringTable.GetString(233995) & "Comparisons"
                     count = 150
@@ -57,9 +65,26 @@ Namespace Reporting
                         lines(141) = .BuildCheckBox("Method 25", 0, 0, 0, "", 0, 0)
                     End With
                 Case 3
-                    Throw New NotImplementedException("layout 3 (BasicRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 4
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Factors", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Frequency variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Model order", "2", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(4) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                    End With
                 Case 4
-                    Throw New NotImplementedException("layout 4 (BasicRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 3
+                    ReDim lines(count)
+                    With calculator
+                        .Push(130, 110)
+                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Responses", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Factor", "", 0, 400, 0, 0, "", 0, 0, 0)
+                        lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                    End With
                 Case 5
                     text = "Variables" & StringTable.GetString(233995) & "Reports" & StringTable.GetString(233995) & "Comparisons"
                     count = 133
@@ -118,15 +143,96 @@ Namespace Reporting
                         lines(88) = .BuildCheckBox("Method 26", 0, 0, 0, "", 0, 0)
                     End With
                 Case 6
-                    Throw New NotImplementedException("layout 6 (BasicRecordParser) is not in this build")
+                    ' Hierarchical clustering: the cells DendrogramBuilder reads.
+                    text = "Variables"
+                    count = 13
+                    ReDim lines(count)
+                    With calculator
+                        .Push(200, 110)
+                        lines(1) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(2) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Row labels", "", 0, 200, 0, 0, "", 0, 0, 0)
+                        lines(13) = .BuildSubHeadingPanel("Linkage: 0 single, 1 complete, 2 simple average, 3 group average, 4 median, 5 centroid, 6 Ward", 0, 0, 0, 0)
+                        lines(3) = .BuildSizedButton(_ButtonType.TextBox_3, "Linkage", "3", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(4) = .BuildSizedButton(_ButtonType.TextBox_3, "Distance (0 Euclidean, 1 Manhattan)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(5) = .BuildCheckBox("Scale by standard deviation", 1, 0, 0, "", 0, 0)
+                        lines(6) = .BuildButton(_ButtonType.Combo_4, "Clusters", "3", 0, 0, 110, 0, 0, "", 0, 0, 0)
+                        lines(9) = .BuildButton(_ButtonType.Combo_4, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0)
+                        .Push(150, 110)
+                        lines(7) = .BuildCheckBox("Linkage", 1, 0, 0, "", 0, 0)
+                        lines(8) = .BuildCheckBox("Cluster membership", 1, 0, 0, "", 0, 0)
+                        lines(10) = .BuildCheckBox("Dendrogram", 1, 0, 0, "", 0, 0)
+                        lines(11) = .BuildButtonCommand(_ButtonType.ButtonDendrogram_83, 12, lines)
+                    End With
                 Case 7
-                    Throw New NotImplementedException("layout 7 (BasicRecordParser) is not in this build")
+                    ' Fuzzy clustering: the cells ClusterAnalysis reads.
+                    text = "Variables"
+                    count = 10
+                    ReDim lines(count)
+                    With calculator
+                        .Push(200, 110)
+                        lines(1) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(2) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Row labels", "", 0, 200, 0, 0, "", 0, 0, 0)
+                        lines(3) = .BuildButton(_ButtonType.Combo_4, "Clusters", "2", 0, 0, 110, 0, 0, "", 0, 0, 0)
+                        lines(4) = .BuildButton(_ButtonType.Combo_4, "Fuzzifier", "2", 0, 0, 110, 0, 0, "", 0, 0, 0)
+                        lines(5) = .BuildButton(_ButtonType.Combo_4, "Maximum iterations", "100", 0, 0, 110, 0, 0, "", 0, 0, 0)
+                        lines(6) = .BuildButton(_ButtonType.Combo_4, "Tolerance", "0.000001", 0, 0, 110, 0, 0, "", 0, 0, 0)
+                        lines(7) = .BuildCheckBox("Scale by standard deviation", 1, 0, 0, "", 0, 0)
+                        lines(10) = .BuildButton(_ButtonType.Combo_4, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0)
+                        .Push(150, 110)
+                        lines(8) = .BuildCheckBox("Cluster centres", 1, 0, 0, "", 0, 0)
+                        lines(9) = .BuildCheckBox("Memberships", 1, 0, 0, "", 0, 0)
+                    End With
                 Case 8
-                    Throw New NotImplementedException("layout 8 (BasicRecordParser) is not in this build")
+                    ' K-means clustering: the cells ReportBuilder17 reads.
+                    text = "Variables"
+                    count = 8
+                    ReDim lines(count)
+                    With calculator
+                        .Push(200, 110)
+                        lines(1) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(2) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Row labels", "", 0, 200, 0, 0, "", 0, 0, 0)
+                        lines(3) = .BuildButton(_ButtonType.Combo_4, "Clusters", "3", 0, 0, 110, 0, 0, "", 0, 0, 0)
+                        lines(4) = .BuildButton(_ButtonType.Combo_4, "Maximum iterations", "20", 0, 0, 110, 0, 0, "", 0, 0, 0)
+                        lines(5) = .BuildCheckBox("Scale by standard deviation", 1, 0, 0, "", 0, 0)
+                        lines(8) = .BuildButton(_ButtonType.Combo_4, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0)
+                        .Push(150, 110)
+                        lines(6) = .BuildCheckBox("Cluster means", 1, 0, 0, "", 0, 0)
+                        lines(7) = .BuildCheckBox("Cluster membership", 1, 0, 0, "", 0, 0)
+                    End With
                 Case 9
-                    Throw New NotImplementedException("layout 9 (BasicRecordParser) is not in this build")
+                    ' Medoid partitioning: the cells ProportionTestReport reads.
+                    text = "Variables"
+                    count = 8
+                    ReDim lines(count)
+                    With calculator
+                        .Push(200, 110)
+                        lines(1) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(2) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Row labels", "", 0, 200, 0, 0, "", 0, 0, 0)
+                        lines(3) = .BuildButton(_ButtonType.Combo_4, "Clusters", "2", 0, 0, 110, 0, 0, "", 0, 0, 0)
+                        lines(4) = .BuildSizedButton(_ButtonType.TextBox_3, "Distance (0 Euclidean, 1 Manhattan)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        lines(5) = .BuildCheckBox("Scale by standard deviation", 1, 0, 0, "", 0, 0)
+                        lines(8) = .BuildButton(_ButtonType.Combo_4, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0)
+                        .Push(150, 110)
+                        lines(6) = .BuildCheckBox("Medoids", 1, 0, 0, "", 0, 0)
+                        lines(7) = .BuildCheckBox("Cluster membership", 1, 0, 0, "", 0, 0)
+                    End With
                 Case 10
-                    Throw New NotImplementedException("layout 10 (BasicRecordParser) is not in this build")
+                    ' Regression clustering: the cells SplineSolver reads.
+                    text = "Variables"
+                    count = 8
+                    ReDim lines(count)
+                    With calculator
+                        .Push(200, 110)
+                        lines(1) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Y variable", "", 0, 200, 0, 0, "", 0, 0, 0)
+                        lines(2) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "X variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(3) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Row labels", "", 0, 200, 0, 0, "", 0, 0, 0)
+                        lines(4) = .BuildButton(_ButtonType.Combo_4, "Clusters", "2", 0, 0, 110, 0, 0, "", 0, 0, 0)
+                        lines(5) = .BuildButton(_ButtonType.Combo_4, "Maximum iterations", "50", 0, 0, 110, 0, 0, "", 0, 0, 0)
+                        lines(8) = .BuildButton(_ButtonType.Combo_4, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0)
+                        .Push(150, 110)
+                        lines(6) = .BuildCheckBox("Cluster regressions", 1, 0, 0, "", 0, 0)
+                        lines(7) = .BuildCheckBox("Cluster membership", 1, 0, 0, "", 0, 0)
+                    End With
             End Select
         End Sub
     End Module

@@ -8,7 +8,17 @@ Namespace Reporting
         Public Sub Parse(ByRef recordType As Integer, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
             Select Case recordType
                 Case 11
-                    Throw New NotImplementedException("layout 11 (ExtendedRecordParser) is not in this build")
+                    text = "Functions"
+                    count = 8
+                    ReDim lines(count)
+                    calculator.Push(130, 110)
+                    lines(1) = calculator.BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Function 1 of X", "", 0, 1, 400)
+                    lines(2) = calculator.BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Function 2 of X", "", 0, 1, 400)
+                    lines(3) = calculator.BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Function 3 of X", "", 0, 1, 400)
+                    lines(4) = calculator.BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Lowest X", "0", 0, 1, 100)
+                    lines(5) = calculator.BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Highest X", "10", 0, 1, 100)
+                    lines(6) = calculator.BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Points", "11", 0, 1, 100)
+                    lines(7) = calculator.ScatterPlotCommand(FENBEFEN.Enums._PlotSubType.ManyGroupsConnected, 8, lines)
                 Case 12
                     text = "Variables" & StringTable.GetString(233995) & "Reports" & StringTable.GetString(233995) & "Plots"
                     count = 170
@@ -250,9 +260,45 @@ Namespace Reporting
                         lines(76) = .ProbabilityPlotCommand(_ProbPlotSubType.FromProcedure, 77, lines)
                     End With
                 Case 18
-                    Throw New NotImplementedException("layout 18 (ExtendedRecordParser) is not in this build")
+                    ' The cells of the several-variable search (14) for one X: the powers of Y
+                    ' (cells 6-12) and of X (13-19), the degrees' designs (42-46) and typed designs.
+                    text = "Variables" & StringTable.GetString(233995) & "Designs"
+                    count = 100
+                    ReDim lines(count)
+                    With calculator
+                        .Push(150, 110)
+                        lines(90) = .BuildHeadingPanel("Variables", 0, 0, 0)
+                        lines(1) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Y", "", 0, 200, 0, 0, "", 0, 0, 0)
+                        lines(3) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "X", "", 0, 200, 0, 0, "", 0, 0, 0)
+                        Dim powers() As String = {"", "1/v^2", "1/v", "1/sqrt(v)", "ln(v)", "sqrt(v)", "v", "v^2"}
+                        For v As Integer = 0 To 1
+                            lines(91 + v) = .BuildHeadingPanel(If(v = 0, "Powers of Y", "Powers of X"), 0, 0, 0)
+                            For k As Integer = 1 To 7
+                                lines(7 * v + 5 + k) = .BuildCheckBox(powers(k), If(k = 6, 1, 0), 0, 0, "", 0, 0)
+                            Next
+                        Next
+                        .Push(150, 110)
+                        lines(95) = .BuildHeadingPanel("Degrees", 0, 0, 0)
+                        For k As Integer = 42 To 46
+                            lines(k) = .BuildSizedButton(_ButtonType.TextBox_3, "Degree " & (k - 41) & " design (0 none, 1-6)", If(k < 44, "4", "0"), 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                        Next
+                        lines(96) = .BuildHeadingPanel("Designs (X is U: U U2 ...)", 0, 0, 0)
+                        For k As Integer = 1 To 10
+                            lines(2 * k + 65) = .BuildSizedButton(_ButtonType.TextBox_3, "Numerator " & k, "", 0, 0, 300, 0, 0, "", 0, 0, 0, 0)
+                            lines(2 * k + 66) = .BuildSizedButton(_ButtonType.TextBox_3, "Denominator " & k, "", 0, 0, 300, 0, 0, "", 0, 0, 0, 0)
+                        Next
+                        lines(65) = .BuildButton(_ButtonType.Combo_4, "Models listed", "100", 0, 0, 120, 0, 0, "", 0, 0, 0)
+                        lines(66) = .BuildButton(_ButtonType.Combo_4, "Limit", "0", 0, 0, 120, 0, 0, "", 0, 0, 0)
+                    End With
                 Case 19
-                    Throw New NotImplementedException("layout 19 (ExtendedRecordParser) is not in this build")
+                    text = "Variables"
+                    count = 5
+                    ReDim lines(count)
+                    calculator.Push(130, 110)
+                    lines(1) = calculator.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Y variables", "", 0, 3, 400)
+                    lines(2) = calculator.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "X variables (blank: the Y variables)", "", 0, 3, 400)
+                    lines(3) = calculator.BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Degree (1 line, 2 quadratic, 3 cubic)", "1", 0, 1, 60)
+                    lines(4) = calculator.ScatterPlotCommand(FENBEFEN.Enums._PlotSubType.CurveFitManyGroups, 5, lines)
                 Case 20
                     text = "Model" & StringTable.GetString(233995) & "Reports" & StringTable.GetString(233995) & "Plots"
                     count = 140
