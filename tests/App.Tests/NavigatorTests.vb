@@ -17,10 +17,12 @@ Public Class NavigatorTests
         Return ReportSettings.PanelForms(id)
     End Function
 
-    ''' <summary>Chooses the list entry of procedure id from a drop-down button.</summary>
-    Private Shared Sub Choose(ByVal button As Button, ByVal id As Integer)
+    ''' <summary>Hides the panel and chooses its procedure's entry from a drop-down button, which shows it again.</summary>
+    Private Shared Sub AssertChoiceShows(ByVal button As Button, ByVal panel As FENBEFEN.PanelFrm)
+        panel.Hide()
         button.PerformClick()
-        button.ContextMenuStrip.Items.Cast(Of ToolStripItem)().First(Function(i) CInt(i.Tag) = id).PerformClick()
+        button.ContextMenuStrip.Items.Cast(Of ToolStripItem)().First(Function(i) CInt(i.Tag) = panel.ProcIdNum).PerformClick()
+        Assert.True(panel.Visible)
     End Sub
 
     ''' <summary>The type of the modal window that action shows, which is closed.</summary>
@@ -77,9 +79,7 @@ Public Class NavigatorTests
         Assert.Equal(ToolStripItemPlacement.Main, panel.GetAboutMenu().Placement)
         ModalShownBy(Sub() panel.GetGreenButton().PerformClick())
         ReportRun.AssertShows(ReportRun.ReportText(), 0.6, 0.0000001)
-        panel.Hide()
-        Choose(nav.RecentButton, 56)
-        Assert.True(panel.Visible)
+        AssertChoiceShows(nav.RecentButton, panel)
         panel.Close()
     End Sub
 
@@ -92,9 +92,7 @@ Public Class NavigatorTests
         panel.GetCancelButton().PerformClick()
         Dim other As FENBEFEN.PanelFrm = OpenPanel(nav.P_045_CorrespondenceAnalysis, 45)
         For Each button As Button In {nav.FavoritesButton, nav.CurrentButton, other.CurrentButton}
-            panel.Hide()
-            Choose(button, 56)
-            Assert.True(panel.Visible)
+            AssertChoiceShows(button, panel)
         Next
         other.Close()
         panel.Close()
