@@ -285,13 +285,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 136.</summary>
-    Friend NotInheritable Class SalesComparisonCalculator
-        Friend Sub GenerateReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (SalesComparisonCalculator) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 154.</summary>
     Friend NotInheritable Class ReportBuilder18
         Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

@@ -64,7 +64,11 @@ Partial Friend Class ReportBuilder21
 
         Select Case criteriaType
             Case 0
-                If values(attribute.VarNo) <> -1.7E+308 Then
+                ' A missing value reads as -1.7E+308, or as empty text (the variable is read as
+                ' text or number).
+                If Not IsNumeric(values(attribute.VarNo)) Then
+                    If CStr(values(attribute.VarNo)) <> "" Then matched = 1
+                ElseIf values(attribute.VarNo) <> -1.7E+308 Then
                     matched = 1
                 End If
             Case 1

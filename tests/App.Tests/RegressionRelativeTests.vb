@@ -1,0 +1,39 @@
+''' <summary>
+''' The regression relatives of issue 36 run from their menu items: comparable sales (136), the
+''' appraisal ratio study (96), all-possible and stepwise regression (54, 61) and the Box-Cox
+''' transformations (300-302), against numbers worked by hand.
+''' </summary>
+Public Class RegressionRelativeTests
+
+    ''' <summary>
+    ''' Comparable sales (136): the subject (row 1, marked in column 3, size 1500) against four
+    ''' sales (price 100000 120000 95000 130000, size 1450 1600 1300 1750), size weighted 1 and
+    ''' adjusted 100 a unit. Distances |size - 1500| / 193.649167 (the sales' standard deviation):
+    ''' 0.258 0.516 1.033 for the three nearest (to 3 decimals, the list's default), adjusted prices 105000 110000 115000; the
+    ''' panel's value is their mean weighted by (3 - distance) / 3 (cell 85, 3): 109461.53.
+    ''' </summary>
+    <Fact>
+    Public Sub ComparableSalesWeightTheNearestSales()
+        Dim rows()() As String = {({"", "1500", "1"}), ({"100000", "1450"}), ({"120000", "1600"}), ({"95000", "1300"}), ({"130000", "1750"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_136_Comparables, 136,
+            Sub(p)
+                ' The variable fields start with their hidden hint (README) and are cleared.
+                For Each k As Integer In {2, 4, 6, 8, 10, 12, 14, 16, 18, 20, 81, 82}.Concat(Enumerable.Range(0, 16).Select(Function(i) 28 + 3 * i))
+                    p.Textbox1(k).Text = ""
+                Next
+                p.Textbox1(1).Text = "3"
+                p.Textbox1(23).Text = "1"
+                p.Textbox1(25).Text = "2"
+                p.Combobox1(26).Text = "1"
+                p.Combobox1(27).Text = "100"
+                p.Combobox1(83).Text = "5"
+                p.Combobox1(84).Text = "3"
+                p.Combobox1(85).Text = "3"
+                p.Combobox1(86).Text = "3"
+            End Sub)
+        ReportRun.AssertShows(report, 0.258, 0.0005)
+        ReportRun.AssertShows(report, 110000, 0.5)
+        ReportRun.AssertShows(report, 109461.53, 1)
+    End Sub
+
+End Class
