@@ -243,13 +243,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 96.</summary>
-    Friend NotInheritable Class BreakReportBuilder
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (BreakReportBuilder) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 99.</summary>
     Friend NotInheritable Class PooledZReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

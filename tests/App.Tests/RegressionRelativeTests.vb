@@ -36,4 +36,26 @@ Public Class RegressionRelativeTests
         ReportRun.AssertShows(report, 109461.53, 1)
     End Sub
 
+    ''' <summary>
+    ''' Appraisal ratio study (96): appraised values 80 90 95 210 240 (column 1) over sale prices
+    ''' 100 100 100 200 200 (column 2), ratios 0.8 0.9 0.95 1.05 1.2: median 0.95, absolute
+    ''' deviations 0.15 0.05 0 0.1 0.25 (COD 100 * 0.11 / 0.95), mean 0.98 and weighted mean
+    ''' 715 / 700 (PRD 0.98 * 700 / 715, in percent).
+    ''' </summary>
+    <Fact>
+    Public Sub AppraisalRatiosMedianCodAndPrd()
+        Dim rows()() As String = {({"80", "100"}), ({"90", "100"}), ({"95", "100"}), ({"210", "200"}), ({"240", "200"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_096_AppraisalRatio, 96,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(2).Text = "2"
+                For Each k As Integer In {3, 4, 6}
+                    p.Textbox1(k).Text = ""
+                Next
+            End Sub)
+        ReportRun.AssertShows(report, 0.95, 0.0000001)
+        ReportRun.AssertShows(report, 100 * 0.11 / 0.95, 0.0000001)
+        ReportRun.AssertShows(report, 98.0 * 700 / 715, 0.0000001)
+    End Sub
+
 End Class
