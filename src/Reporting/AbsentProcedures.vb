@@ -95,13 +95,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 31.</summary>
-    Friend NotInheritable Class PowerReport3
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (PowerReport3) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 32.</summary>
     Friend NotInheritable Class GoodnessOfFitReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

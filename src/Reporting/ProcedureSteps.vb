@@ -126,5 +126,60 @@ Module ProcedureSteps
         Return ReportSettings.Columns(varNo)
     End Function
 
+    ''' <summary>
+    ''' A generated design: its runs (rows 1 to n of runs, one column a factor) written into the data
+    ''' sheet from column firstColumn on when one is named (each column headed by its factor's name
+    ''' and emptied below the last run), and listed in the report, eight factors a table.
+    ''' </summary>
+    Sub WriteDesign(ByVal names() As String, ByVal runs(,) As Object, ByVal firstColumn As Integer, ByRef he As ReportTypes.HeType)
+        Dim n As Integer = runs.GetUpperBound(0)
+        Dim factors As Integer = runs.GetUpperBound(1)
+        If firstColumn > 0 Then
+            Dim last As Integer = Math.Max(n, CellWriter.GetCount())
+            For j As Integer = 1 To factors
+                CellWriter.SetColumnName(firstColumn + j - 1, True, False, names(j), True)
+                For row As Integer = 1 To last
+                    CellWriter.SetValue(If(row <= n, runs(row, j), Nothing), row, firstColumn + j - 1)
+                Next
+            Next
+        End If
+        For first As Integer = 1 To factors Step 8
+            Dim width As Integer = Math.Min(8, factors - first + 1)
+            Dim cells(width) As Object
+            cells(0) = "Run"
+            For j As Integer = 1 To width
+                cells(j) = names(first + j - 1)
+            Next
+            WriteHeading(cells, he)
+            For row As Integer = 1 To n
+                cells(0) = row
+                For j As Integer = 1 To width
+                    cells(j) = runs(row, first + j - 1)
+                Next
+                WriteCells(cells, he)
+            Next
+            ReportPrinter.WriteBlankLine(he)
+        Next
+    End Sub
+
+    ''' <summary>The runs (rows 1 to n of runs) put in a random order, the stream seeded from the clock.</summary>
+    Sub ShuffleRuns(ByRef runs(,) As Object)
+        Dim seed As Integer
+        RandomSource.SeedFrom("", seed)
+        For row As Integer = runs.GetUpperBound(0) To 2 Step -1
+            Dim other As Integer = 1 + CInt(Math.Floor(RandomSource.NextRandom() * row))
+            For j As Integer = 1 To runs.GetUpperBound(1)
+                Dim value As Object = runs(row, j)
+                runs(row, j) = runs(other, j)
+                runs(other, j) = value
+            Next
+        Next
+    End Sub
+
+    ''' <summary>The name of a design's factor j: the letters A to Z, then X27, X28, ...</summary>
+    Function FactorLetter(ByVal j As Integer) As String
+        Return If(j <= 26, Chr(64 + j), "X" & j)
+    End Function
+
 End Module
 End Namespace
