@@ -397,13 +397,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 86: the class is here, its entry is not.</summary>
-    Partial Class SampleBuffer
-        Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (SampleBuffer) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 261: the class is here, its entry is not.</summary>
     Partial Class GroupTableBuilder
         Friend Sub BuildRosePlot(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

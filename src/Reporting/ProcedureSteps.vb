@@ -181,5 +181,17 @@ Module ProcedureSteps
         Return If(j <= 26, Chr(64 + j), "X" & j)
     End Function
 
+    ''' <summary>
+    ''' Every combination of the levels 1 to sizes(f) of the factors 1 to count, as
+    ''' combos(factor, run) for the runs 1 to total, the last factor changing fastest
+    ''' (Algorithms.EnumerateCombinations).
+    ''' </summary>
+    Function FactorialRuns(ByVal count As Integer, ByVal sizes() As Integer, ByRef total As Integer) As Integer(,)
+        Dim combos(,) As Integer = Nothing
+        Dim current(count) As Integer
+        Algorithms.EnumerateCombinations(0, count, current, sizes, combos, total)
+        Return combos
+    End Function
+
 End Module
 End Namespace

@@ -1,7 +1,7 @@
 Namespace Reporting
 ''' <summary>
-''' Holds fields only. Each array stays Nothing until assigned, so code must check it before
-''' indexing, and each count starts at zero.
+''' The design generator (procedure 86, LoadReport). Each array stays Nothing until assigned, so
+''' code must check it before indexing, and each count starts at zero.
 ''' </summary>
 Friend NotInheritable Class SampleBuffer
 
@@ -69,5 +69,58 @@ Friend NotInheritable Class SampleBuffer
     Private token As String
 
     Private results(,) As Object
+
+    ''' <summary>
+    ''' Design generator (procedure 86): the full factorial of the factors whose fields (cells 1 to
+    ''' 8) name their levels, separated by spaces, each run repeated as many times as cell 9 asks,
+    ''' in random order where cell 10 is checked; the design goes to the data sheet from the column
+    ''' of cell 11 and into the report.
+    ''' </summary>
+    Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cellItems() As ReportTypes.CellRecord, ByRef panelForm As FENBEFEN.PanelFrm)
+        Dim he As ReportTypes.HeType
+        Dim rulers() As ReportTypes.RulerType = Nothing
+        cells = cellItems
+        panel = panelForm
+        On Error GoTo Failed
+        ValueTools.LoadLabels(procedureId, labels)
+        title = labels(1)
+        Dim levels(8)() As String
+        ReDim classCounts(8), groupNames(8)
+        columnCount = 0
+        For k As Integer = 1 To 8
+            Dim words() As String = CStr(cells(k).Values(0)).Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
+            If words.Length > 0 Then
+                columnCount += 1
+                levels(columnCount) = words
+                classCounts(columnCount) = words.Length
+                groupNames(columnCount) = ProcedureSteps.FactorLetter(k)
+            End If
+        Next
+        If columnCount = 0 Then
+            MsgBox(StringTable.GetString(1119044))
+            Exit Sub
+        End If
+        sampleCount = Math.Max(1, CInt(MathHelper.ReadDouble(cells(9).Values(0))))
+        Dim combos(,) As Integer = ProcedureSteps.FactorialRuns(columnCount, classCounts, itemCount)
+        rowCount = itemCount * sampleCount
+        ReDim results(rowCount, columnCount)
+        For rowIndex = 1 To rowCount
+            For k As Integer = 1 To columnCount
+                results(rowIndex, k) = levels(k)(combos(k, (rowIndex - 1) \ sampleCount + 1) - 1)
+            Next
+        Next
+        If CInt(cells(10).Values(0)) <> 0 Then ProcedureSteps.ShuffleRuns(results)
+
+        ProcedureSteps.BeginReport(panel, he, rulers)
+        ProcedureSteps.WriteTitle(title, "Runs " & rowCount, "Factors " & columnCount, he, rulers)
+        ProcedureSteps.WriteDesign(groupNames, results, SpecParser.ReadFirstValue(0, CStr(cells(11).Values(0))), he)
+        ProcedureSteps.EndReport(panel, he)
+        Exit Sub
+
+Failed:
+        Cursor.Current = Cursors.Default
+        StringSplitter.ShowFatalError()
+        ReportPrinter.RefreshPageDisplay(True)
+    End Sub
 End Class
 End Namespace

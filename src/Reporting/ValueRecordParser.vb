@@ -43,7 +43,19 @@ Namespace Reporting
                 Case 85
                     Throw New NotImplementedException("layout 85 (ValueRecordParser) is not in this build")
                 Case 86
-                    Throw New NotImplementedException("layout 86 (ValueRecordParser) is not in this build")
+                    ' Design generator: the cells SampleBuffer.LoadReport reads.
+                    text = "Design"
+                    count = 11
+                    ReDim lines(count)
+                    With calculator
+                        .Push(160, 300)
+                        For k As Integer = 1 To 8
+                            lines(k) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Factor " & Chr(64 + k) & " levels", If(k <= 2, "1 2", ""), 0, 0, 300)
+                        Next
+                        lines(9) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Replicates", "1", 0, 0, 110)
+                        lines(10) = .BuildCheckBox("Random order", 0, 0)
+                        lines(11) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVarOutput_49, "First column of the design", "", 0)
+                    End With
                 Case 87
                     PlotLayouts.BarChartPanel(FENBEFEN.Enums._ButtonType.ButtonBarChart1_71, ReportWriter4.FormOption.One, "Group variable", text, count, lines, calculator)
                 Case 88

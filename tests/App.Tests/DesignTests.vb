@@ -26,6 +26,22 @@ Public Class DesignTests
         Assert.Equal("", Column(6, 8).Trim())
     End Sub
 
+    ''' <summary>
+    ''' Design generator (86): factor A at 1 2 and B at L M H, each run twice: the 6 combinations
+    ''' (B changing fastest) in 12 runs.
+    ''' </summary>
+    <Fact>
+    Public Sub DesignGeneratorRepeatsTheFullFactorial()
+        Dim report = MultivariateTests.RunFromNavigator({}, Function(n) n.P_086_DOEDG, 86,
+            Sub(p)
+                p.Combobox1(2).Text = "L M H"
+                p.Combobox1(9).Text = "2"
+                p.Textbox1(11).Text = "1"
+            End Sub)
+        Assert.Equal("1 1 1 1 1 1 2 2 2 2 2 2", Column(1, 12))
+        Assert.Equal("L L M M H H L L M M H H", Column(2, 12))
+    End Sub
+
     ''' <summary>Rows 1 to n of the data sheet's column c, joined by spaces.</summary>
     Friend Shared Function Column(ByVal c As Integer, ByVal n As Integer) As String
         Dim sheet = AppContext.ActiveDocument.Grid.DataSheet
