@@ -102,14 +102,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 33. As a namespace member it is found before the unused structure
-    ''' PatternCatalog.ReportData, which the run switch used to reach.</summary>
-    Friend NotInheritable Class ReportData
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportData) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 35.</summary>
     Friend NotInheritable Class RulerLayout
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

@@ -129,20 +129,23 @@ Module ProcedureSteps
     ''' <summary>
     ''' A generated design: its runs (rows 1 to n of runs, one column a factor) written into the data
     ''' sheet from column firstColumn on when one is named (each column headed by its factor's name
-    ''' and emptied below the last run), and listed in the report, eight factors a table.
+    ''' and emptied below the last run), and listed in the report, eight factors a table. With
+    ''' blocks the last column is the block, written to the column blockColumn (where it is 0, not
+    ''' written).
     ''' </summary>
-    Sub WriteDesign(ByVal names() As String, ByVal runs(,) As Object, ByVal firstColumn As Integer, ByRef he As ReportTypes.HeType)
+    Sub WriteDesign(ByVal names() As String, ByVal runs(,) As Object, ByVal firstColumn As Integer, ByRef he As ReportTypes.HeType, Optional ByVal blocks As Boolean = False, Optional ByVal blockColumn As Integer = 0)
         Dim n As Integer = runs.GetUpperBound(0)
         Dim factors As Integer = runs.GetUpperBound(1)
-        If firstColumn > 0 Then
-            Dim last As Integer = Math.Max(n, CellWriter.GetCount())
-            For j As Integer = 1 To factors
-                CellWriter.SetColumnName(firstColumn + j - 1, True, False, names(j), True)
+        Dim last As Integer = Math.Max(n, CellWriter.GetCount())
+        For j As Integer = 1 To factors
+            Dim column As Integer = If(blocks AndAlso j = factors, blockColumn, If(firstColumn > 0, firstColumn + j - 1, 0))
+            If column > 0 Then
+                CellWriter.SetColumnName(column, True, False, names(j), True)
                 For row As Integer = 1 To last
-                    CellWriter.SetValue(If(row <= n, runs(row, j), Nothing), row, firstColumn + j - 1)
+                    CellWriter.SetValue(If(row <= n, runs(row, j), Nothing), row, column)
                 Next
-            Next
-        End If
+            End If
+        Next
         For first As Integer = 1 To factors Step 8
             Dim width As Integer = Math.Min(8, factors - first + 1)
             Dim cells(width) As Object
@@ -162,12 +165,16 @@ Module ProcedureSteps
         Next
     End Sub
 
-    ''' <summary>The runs (rows 1 to n of runs) put in a random order, the stream seeded from the clock.</summary>
-    Sub ShuffleRuns(ByRef runs(,) As Object)
+    ''' <summary>
+    ''' The runs (rows 1 to n of runs, or first to last) put in a random order, the stream seeded
+    ''' from the clock.
+    ''' </summary>
+    Sub ShuffleRuns(ByRef runs(,) As Object, Optional ByVal first As Integer = 1, Optional ByVal last As Integer = 0)
         Dim seed As Integer
         RandomSource.SeedFrom("", seed)
-        For row As Integer = runs.GetUpperBound(0) To 2 Step -1
-            Dim other As Integer = 1 + CInt(Math.Floor(RandomSource.NextRandom() * row))
+        If last = 0 Then last = runs.GetUpperBound(0)
+        For row As Integer = last To first + 1 Step -1
+            Dim other As Integer = first + CInt(Math.Floor(RandomSource.NextRandom() * (row - first + 1)))
             For j As Integer = 1 To runs.GetUpperBound(1)
                 Dim value As Object = runs(row, j)
                 runs(row, j) = runs(other, j)

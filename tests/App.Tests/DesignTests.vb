@@ -42,6 +42,47 @@ Public Class DesignTests
         Assert.Equal("L L M M H H L L M M H H", Column(2, 12))
     End Sub
 
+    ''' <summary>
+    ''' Two-level factorial design (33, opened by its id, as no menu item opens it): factors A and B
+    ''' at -1 1 in standard order (A fastest), twice, each replicate a block (column 3).
+    ''' </summary>
+    <Fact>
+    Public Sub TwoLevelFactorialInTwoBlocks()
+        RunPanel(33,
+            Sub(p)
+                p.Textbox1(1).Text = "2"
+                p.Combobox1(7).Text = "-1 1"
+                p.Combobox1(8).Text = "-1 1"
+                p.Combobox1(9).Text = ""
+                p.Textbox1(6).Text = "1"
+                p.Textbox1(5).Text = "3"
+            End Sub)
+        Assert.Equal("-1 1 -1 1 -1 1 -1 1", Column(1, 8))
+        Assert.Equal("-1 -1 1 1 -1 -1 1 1", Column(2, 8))
+        Assert.Equal("1 1 1 1 2 2 2 2", Column(3, 8))
+    End Sub
+
+    ''' <summary>
+    ''' Builds the panel of a procedure that no menu item opens as SeriesBuilder.OpenEntryForm
+    ''' builds a procedure's panel (the procedure table has no panel for it), sets it up and presses
+    ''' its Run item on an empty sheet.
+    ''' </summary>
+    Private Shared Sub RunPanel(ByVal id As Integer, ByVal setup As Action(Of FENBEFEN.PanelFrm))
+        ReportRun.TypeRows({})
+        MenuSetup.ShowPassForm()
+        Dim panel As New FENBEFEN.PanelFrm With {.ProcIdNum = id}
+        ReportSettings.PanelForms(id) = panel
+        panel.Panel_Init()
+        panel.Show()
+        setup(panel)
+        Using closer As New Timer With {.Interval = 500}
+            AddHandler closer.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList().ForEach(Sub(f) f.Close())
+            closer.Start()
+            panel.GetAboutMenu().PerformClick()
+        End Using
+        panel.Close()
+    End Sub
+
     ''' <summary>Rows 1 to n of the data sheet's column c, joined by spaces.</summary>
     Friend Shared Function Column(ByVal c As Integer, ByVal n As Integer) As String
         Dim sheet = AppContext.ActiveDocument.Grid.DataSheet
