@@ -95,13 +95,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 32.</summary>
-    Friend NotInheritable Class GoodnessOfFitReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (GoodnessOfFitReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 35.</summary>
     Friend NotInheritable Class RulerLayout
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
@@ -225,20 +218,6 @@ Namespace Reporting
     Friend NotInheritable Class ToleranceReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
             Throw New NotImplementedException("procedure " & procedureId & " (ToleranceReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 99.</summary>
-    Friend NotInheritable Class PooledZReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (PooledZReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 104.</summary>
-    Friend NotInheritable Class ReportBuilder29
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder29) is not in this build")
         End Sub
     End Class
 

@@ -170,18 +170,32 @@ Module ProcedureSteps
     ''' from the clock.
     ''' </summary>
     Sub ShuffleRuns(ByRef runs(,) As Object, Optional ByVal first As Integer = 1, Optional ByVal last As Integer = 0)
-        Dim seed As Integer
-        RandomSource.SeedFrom("", seed)
         If last = 0 Then last = runs.GetUpperBound(0)
-        For row As Integer = last To first + 1 Step -1
-            Dim other As Integer = first + CInt(Math.Floor(RandomSource.NextRandom() * (row - first + 1)))
+        Dim order() As Integer = RandomOrder(last - first + 1)
+        Dim copy As Object(,) = CType(runs.Clone(), Object(,))
+        For row As Integer = first To last
             For j As Integer = 1 To runs.GetUpperBound(1)
-                Dim value As Object = runs(row, j)
-                runs(row, j) = runs(other, j)
-                runs(other, j) = value
+                runs(row, j) = copy(first + order(row - first), j)
             Next
         Next
     End Sub
+
+    ''' <summary>The numbers 0 to n - 1 in a random order, the stream seeded from the clock.</summary>
+    Function RandomOrder(ByVal n As Integer) As Integer()
+        Dim seed As Integer
+        RandomSource.SeedFrom("", seed)
+        Dim order(n - 1) As Integer
+        For k As Integer = 0 To n - 1
+            order(k) = k
+        Next
+        For k As Integer = n - 1 To 1 Step -1
+            Dim other As Integer = CInt(Math.Floor(RandomSource.NextRandom() * (k + 1)))
+            Dim value As Integer = order(k)
+            order(k) = order(other)
+            order(other) = value
+        Next
+        Return order
+    End Function
 
     ''' <summary>The name of a design's factor j: the letters A to Z, then X27, X28, ...</summary>
     Function FactorLetter(ByVal j As Integer) As String

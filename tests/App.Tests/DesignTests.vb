@@ -63,6 +63,58 @@ Public Class DesignTests
     End Sub
 
     ''' <summary>
+    ''' Taguchi design (32) of a three-level and a two-level factor: the L9 array, A in its first
+    ''' column (1 1 1 2 2 2 3 3 3), B in the second (1 2 3 1 2 3 ...) with its levels in turn (3
+    ''' taken as 1, a dummy level).
+    ''' </summary>
+    <Fact>
+    Public Sub TaguchiArrayWithADummyLevel()
+        Dim report = MultivariateTests.RunFromNavigator({}, Function(n) n.P_032_DOET, 32,
+            Sub(p)
+                p.Combobox1(4).Text = "1"
+                p.Combobox1(5).Text = "1"
+                p.Combobox1(6).Text = "0"
+                p.Combobox1(7).Text = "0"
+                p.Textbox1(3).Text = "1"
+            End Sub)
+        Assert.Equal("1 1 1 2 2 2 3 3 3", Column(1, 9))
+        Assert.Equal("1 2 1 1 2 1 1 2 1", Column(2, 9))
+    End Sub
+
+    ''' <summary>
+    ''' Latin square (99) of the treatments A B C with the second letters x y z: A B C / B C A /
+    ''' C A B and (i + 2 j) mod 3: x z y / y x z / z y x, rows and columns numbered.
+    ''' </summary>
+    <Fact>
+    Public Sub GraecoLatinSquareOfThree()
+        Dim report = MultivariateTests.RunFromNavigator({}, Function(n) n.P_099_DOELS, 99,
+            Sub(p)
+                p.Combobox1(3).Text = ""
+                p.Combobox1(4).Text = ""
+                p.Combobox1(5).Text = "A B C"
+                p.Combobox1(6).Text = "x y z"
+                p.Textbox1(1).Text = "1"
+            End Sub)
+        Assert.Equal("1 1 1 2 2 2 3 3 3", Column(1, 9))
+        Assert.Equal("A B C B C A C A B", Column(3, 9))
+        Assert.Equal("x z y y x z z y x", Column(4, 9))
+    End Sub
+
+    ''' <summary>
+    ''' Balanced Latin square (104, from its panel, as no menu item opens it) of A B C D: sequences
+    ''' A B D C, B C A D, C D B A, D A C B (each treatment follows every other once).
+    ''' </summary>
+    <Fact>
+    Public Sub WilliamsSquareOfFour()
+        RunPanel(104,
+            Sub(p)
+                p.Combobox1(4).Text = "A B C D"
+                p.Textbox1(1).Text = "1"
+            End Sub)
+        Assert.Equal("A B D C B C A D C D B A D A C B", Column(3, 16))
+    End Sub
+
+    ''' <summary>
     ''' Builds the panel of a procedure that no menu item opens as SeriesBuilder.OpenEntryForm
     ''' builds a procedure's panel (the procedure table has no panel for it), sets it up and presses
     ''' its Run item on an empty sheet.
