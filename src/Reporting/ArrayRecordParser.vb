@@ -26,7 +26,17 @@ Namespace Reporting
                 Case 28
                     Throw New NotImplementedException("layout 28 (ArrayRecordParser) is not in this build")
                 Case 29
-                    Throw New NotImplementedException("layout 29 (ArrayRecordParser) is not in this build")
+                    ' Fractional factorial design: the cells CodeTableReport.BuildTable reads.
+                    text = "Design"
+                    count = 4
+                    ReDim lines(count)
+                    With calculator
+                        .Push(160, 200)
+                        lines(1) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Factors", "5", 0, 0, 110)
+                        lines(2) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Runs (a power of 2)", "8", 0, 0, 110)
+                        lines(3) = .BuildCheckBox("Random order", 0, 0)
+                        lines(4) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVarOutput_49, "First column of the design", "", 0)
+                    End With
                 Case 30
                     Throw New NotImplementedException("layout 30 (ArrayRecordParser) is not in this build")
             End Select

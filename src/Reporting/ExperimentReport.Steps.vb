@@ -7,6 +7,29 @@ Partial Friend NotInheritable Class ExperimentReport
     End Sub
 
     ''' <summary>
+    ''' The alias structure of a generated two-level design (procedure 29): the generators of its
+    ''' extra factors and its defining relation, found from its sign columns (signs(run, factor))
+    ''' as a run of the analysis finds them (BuildEffectTable, CollectWords), and written as the
+    ''' analysis writes its factor section.
+    ''' </summary>
+    Friend Sub WriteAliasStructure(ByVal procedureId As Integer, ByVal signs(,) As Integer, ByVal runs As Integer, ByVal factors As Integer, ByRef he As ReportTypes.HeType)
+        ValueTools.LoadTitles(procedureId, Titles)
+        Writer = he
+        Matrix = signs
+        RowCountN = runs
+        Offset = factors
+        Replicates = 1
+        TrialCount = 1
+        RandomSource.Reseed(0)
+        InitializeRulers()
+        ValidateParameters()
+        BuildEffectTable()
+        CollectWords()
+        WriteFactorSection()
+        he = Writer
+    End Sub
+
+    ''' <summary>
     ''' The +1/-1 contrast columns of a blocking factor with 2^bits levels: signs(level, term) for
     ''' terms 1 to 2^bits - 1, term t being the product of the level's bits that t holds, in the
     ''' order the effect codes are numbered (A, B, AB, C, ...).

@@ -8,6 +8,22 @@ Imports Reporting
 Public Class DesignTests
 
     ''' <summary>
+    ''' Fractional factorial design (29) of five factors in eight runs: A, B, C the 2^3 factorial in
+    ''' standard order, D = ABC (the longest word), E = BC (every further word gives two words of
+    ''' three letters; the first tried is kept); the defining relation I = ABCD = BCE = ADE as the
+    ''' two-level analysis finds it.
+    ''' </summary>
+    <Fact>
+    Public Sub FractionalFactorialAndItsDefiningRelation()
+        Dim report = MultivariateTests.RunFromNavigator({}, Function(n) n.P_029_DOEFF, 29, Sub(p) p.Textbox1(4).Text = "1")
+        Assert.Equal("-1 1 -1 1 -1 1 -1 1", Column(1, 8))
+        Assert.Equal("-1 1 1 -1 1 -1 -1 1", Column(4, 8))
+        Assert.Equal("1 1 -1 -1 -1 -1 1 1", Column(5, 8))
+        Assert.Contains("ABCD", report)
+        Assert.Contains("ADE", report)
+    End Sub
+
+    ''' <summary>
     ''' Screening design (31) of five factors: eight runs, the cyclic shifts of Paley's row for 7
     ''' (+ at 0 and at the residues 1, 2, 4) and a run of lows: factor A + - - + - + + -, factor B
     ''' + + - - + - + -, written from column 1 as the factors' low and high values.
