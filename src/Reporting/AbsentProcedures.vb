@@ -81,13 +81,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 30.</summary>
-    Friend NotInheritable Class PowerReport2
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (PowerReport2) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 35.</summary>
     Friend NotInheritable Class RulerLayout
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

@@ -38,7 +38,19 @@ Namespace Reporting
                         lines(4) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVarOutput_49, "First column of the design", "", 0)
                     End With
                 Case 30
-                    Throw New NotImplementedException("layout 30 (ArrayRecordParser) is not in this build")
+                    ' Response surface design: the cells PowerReport2.BuildReport reads.
+                    text = "Design"
+                    count = 6
+                    ReDim lines(count)
+                    With calculator
+                        .Push(160, 200)
+                        lines(1) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Factors", "3", 0, 0, 110)
+                        lines(2) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Design (0 central composite, 1 Box-Behnken)", "0", 0, 0, 110)
+                        lines(3) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Axial distance (0 rotatable)", "0", 0, 0, 110)
+                        lines(4) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Center points", "4", 0, 0, 110)
+                        lines(5) = .BuildCheckBox("Random order", 0, 0)
+                        lines(6) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVarOutput_49, "First column of the design", "", 0)
+                    End With
             End Select
         End Sub
     End Module

@@ -24,6 +24,27 @@ Public Class DesignTests
     End Sub
 
     ''' <summary>
+    ''' Response surface design (30): the rotatable central composite design of two factors, the
+    ''' 2^2 factorial, the axial runs at 4^(1/4) = 1.414214 and two center runs.
+    ''' </summary>
+    <Fact>
+    Public Sub RotatableCentralCompositeDesign()
+        Dim report = MultivariateTests.RunFromNavigator({}, Function(n) n.P_030_DOERS, 30,
+            Sub(p)
+                p.Combobox1(1).Text = "2"
+                p.Combobox1(4).Text = "2"
+                p.Textbox1(6).Text = "1"
+            End Sub)
+        Dim a = Column(1, 10).Split(" "c).Select(Function(v) Double.Parse(v, Globalization.CultureInfo.InvariantCulture)).ToArray()
+        Dim b = Column(2, 10).Split(" "c).Select(Function(v) Double.Parse(v, Globalization.CultureInfo.InvariantCulture)).ToArray()
+        Assert.Equal({-1.0, 1, -1, 1}, a.Take(4))
+        Assert.Equal({-1.0, -1, 1, 1}, b.Take(4))
+        Assert.Equal(-1.414214, a(4), 6)
+        Assert.Equal(1.414214, b(7), 6)
+        Assert.Equal({0.0, 0}, a.Skip(8))
+    End Sub
+
+    ''' <summary>
     ''' Screening design (31) of five factors: eight runs, the cyclic shifts of Paley's row for 7
     ''' (+ at 0 and at the residues 1, 2, 4) and a run of lows: factor A + - - + - + + -, factor B
     ''' + + - - + - + -, written from column 1 as the factors' low and high values.
