@@ -207,13 +207,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 105.</summary>
-    Friend NotInheritable Class ReportBuilder7
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ReportBuilder7) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 107.</summary>
     Friend NotInheritable Class VarianceReport
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

@@ -131,9 +131,9 @@ Module ProcedureSteps
     ''' sheet from column firstColumn on when one is named (each column headed by its factor's name
     ''' and emptied below the last run), and listed in the report, eight factors a table. With
     ''' blocks the last column is the block, written to the column blockColumn (where it is 0, not
-    ''' written).
+    ''' written). Where list is False the report does not list it.
     ''' </summary>
-    Sub WriteDesign(ByVal names() As String, ByVal runs(,) As Object, ByVal firstColumn As Integer, ByRef he As ReportTypes.HeType, Optional ByVal blocks As Boolean = False, Optional ByVal blockColumn As Integer = 0)
+    Sub WriteDesign(ByVal names() As String, ByVal runs(,) As Object, ByVal firstColumn As Integer, ByRef he As ReportTypes.HeType, Optional ByVal blocks As Boolean = False, Optional ByVal blockColumn As Integer = 0, Optional ByVal list As Boolean = True)
         Dim n As Integer = runs.GetUpperBound(0)
         Dim factors As Integer = runs.GetUpperBound(1)
         Dim last As Integer = Math.Max(n, CellWriter.GetCount())
@@ -146,6 +146,7 @@ Module ProcedureSteps
                 Next
             End If
         Next
+        If Not list Then Exit Sub
         For first As Integer = 1 To factors Step 8
             Dim width As Integer = Math.Min(8, factors - first + 1)
             Dim cells(width) As Object

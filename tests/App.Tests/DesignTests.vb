@@ -45,6 +45,30 @@ Public Class DesignTests
     End Sub
 
     ''' <summary>
+    ''' D-optimal design (105) of three runs for the quadratic in x (the candidate columns x and
+    ''' x^2 after the intercept) from x = -1 -0.5 0 0.5 1: the ends and the middle, whose X'X has
+    ''' determinant 2^2 = 4 (det X = 2).
+    ''' </summary>
+    <Fact>
+    Public Sub DOptimalRunsOfAQuadratic()
+        Dim rows()() As String = {({"-1", "1"}), ({"-0.5", "0.25"}), ({"0", "0"}), ({"0.5", "0.25"}), ({"1", "1"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_105_DOEDO, 105,
+            Sub(p)
+                p.Combobox1(1).Text = "3"
+                p.Textbox1(2).Text = "1 2"
+                p.Combobox1(3).Text = "1"
+                p.Combobox1(8).Text = "5"
+                p.Combobox1(13).Text = "0"
+                p.Combobox1(14).Text = "0"
+                p.Textbox1(7).Text = "3"
+                p.Textbox1(27).Text = "5"
+            End Sub)
+        Assert.Equal("-1 0 1", Column(3, 3))
+        Assert.Equal("1 3 5", Column(5, 3))
+        ReportRun.AssertShows(report, 4, 0.000001)
+    End Sub
+
+    ''' <summary>
     ''' Screening design (31) of five factors: eight runs, the cyclic shifts of Paley's row for 7
     ''' (+ at 0 and at the residues 1, 2, 4) and a run of lows: factor A + - - + - + + -, factor B
     ''' + + - - + - + -, written from column 1 as the factors' low and high values.
