@@ -39,27 +39,6 @@ Namespace FENBEFEN
         End Sub
     End Class
 
-    ''' <summary>Procedure 424.</summary>
-    Friend NotInheritable Class ClusRandMeansDatabase
-        Friend Sub LoadReport(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ClusRandMeansDatabase) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 425.</summary>
-    Friend NotInheritable Class ClusRandPropsDatabase
-        Friend Sub RunReport(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ClusRandPropsDatabase) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 426.</summary>
-    Friend NotInheritable Class ClusRandRatesDatabase
-        Friend Sub RunReport(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (ClusRandRatesDatabase) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 398: the class is here, its entry is not.</summary>
     Partial Class CircularCorr
         Friend Sub GenerateRoseReport(ByRef procedureId As Integer, ByRef cells() As Reporting.ReportTypes.CellRecord, ByRef panel As PanelFrm)

@@ -49,11 +49,45 @@ Namespace Reporting
                         lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                     End With
                 Case 424
-                    Throw New NotImplementedException("layout 424 (FooterRecordParser) is not in this build")
+                    ' Cluster-randomized trial: the cells ClusRand*Database reads.
+                    text = "Variables"
+                    count = 5
+                    ReDim lines(count)
+                    With calculator
+                        .Push(160, 200)
+                        lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Response variable", "", 0)
+                        lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group variable (two groups)", "", 0)
+                        lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Cluster variable", "", 0)
+                        lines(4) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Confidence level (%)", "95", 0, 0, 110)
+                        lines(5) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Decimals", "4", 0, 0, 110)
+                    End With
                 Case 425
-                    Throw New NotImplementedException("layout 425 (FooterRecordParser) is not in this build")
+                    ' Cluster-randomized trial: the cells ClusRand*Database reads.
+                    text = "Variables"
+                    count = 5
+                    ReDim lines(count)
+                    With calculator
+                        .Push(160, 200)
+                        lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Response variable (1 an event)", "", 0)
+                        lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group variable (two groups)", "", 0)
+                        lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Cluster variable", "", 0)
+                        lines(4) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Confidence level (%)", "95", 0, 0, 110)
+                        lines(5) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Decimals", "4", 0, 0, 110)
+                    End With
                 Case 426
-                    Throw New NotImplementedException("layout 426 (FooterRecordParser) is not in this build")
+                    ' Cluster-randomized trial: the cells ClusRand*Database reads.
+                    text = "Variables"
+                    count = 6
+                    ReDim lines(count)
+                    With calculator
+                        .Push(160, 200)
+                        lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Events variable", "", 0)
+                        lines(6) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Exposure variable", "", 0)
+                        lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group variable (two groups)", "", 0)
+                        lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Cluster variable", "", 0)
+                        lines(4) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Confidence level (%)", "95", 0, 0, 110)
+                        lines(5) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Decimals", "4", 0, 0, 110)
+                    End With
             End Select
         End Sub
     End Module

@@ -153,9 +153,13 @@ Module NormalDistribution
 
 #Region "F"
 
-    ''' <summary>F distribution function at f with df1 and df2 degrees of freedom.</summary>
+    ''' <summary>
+    ''' F distribution function at f with df1 and df2 degrees of freedom; 1 without degrees of
+    ''' freedom (the ratio of a variance to none, which the two-sample tests give as 99999^2).
+    ''' </summary>
     Function ComputeRatio(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
         If f <= 0 Then Return 0
+        If df1 <= 0 OrElse df2 <= 0 Then Return 1
         Return Dist.FisherSnedecor.CDF(df1, df2, f)
     End Function
 

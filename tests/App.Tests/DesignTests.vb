@@ -176,6 +176,63 @@ Public Class DesignTests
     End Sub
 
     ''' <summary>
+    ''' Cluster-randomized trial of means (424): group A's clusters 1 3 | 5 7, group B's 2 2 | 4 6.
+    ''' Cluster means 2 6 and 2 5: pooled variance (8 + 4.5) / 2, standard error 2.5, t = 0.5 / 2.5 =
+    ''' 0.2; between clusters 25 on 2 df, within 6 on 4, m0 = (8 - 4) / 2: ICC = (12.5 - 1.5) /
+    ''' (12.5 + 1.5) = 0.7857, design effect 1 + (16 / 8 - 1) ICC = 1.7857.
+    ''' </summary>
+    <Fact>
+    Public Sub ClusterTrialOfMeans()
+        Dim report = RunTrial(Function(n) n.P_424_ClustMeans_2, 424, {({"1", "A", "1"}), ({"3", "A", "1"}), ({"5", "A", "2"}), ({"7", "A", "2"}),
+            ({"2", "B", "3"}), ({"2", "B", "3"}), ({"4", "B", "4"}), ({"6", "B", "4"})}, Sub(p) Return)
+        ReportRun.AssertShows(report, 0.2, 0.00005)
+        ReportRun.AssertShows(report, 0.7857, 0.00005)
+        ReportRun.AssertShows(report, 1.7857, 0.00005)
+    End Sub
+
+    ''' <summary>
+    ''' Cluster-randomized trial of proportions (425): group A's clusters 1 1 0 0 | 1 0 0 0, B's 0 0 0
+    ''' 0 | 1 0 0 0; proportions 3/8 and 1/8, pooled 1/4. Between clusters 0.25 on 2 df, within 2.5
+    ''' on 12, m0 = 4: ICC = (0.125 - 0.2083) / 0.75 = -0.1111, inflation 1 + 3 ICC = 2/3; adjusted
+    ''' chi-square 2 x 8 (1/8)^2 / (2/3 x 3/16) = 2.
+    ''' </summary>
+    <Fact>
+    Public Sub ClusterTrialOfProportions()
+        Dim rows As New List(Of String())
+        For Each cluster In {({"A", "1", "1100"}), ({"A", "2", "1000"}), ({"B", "3", "0000"}), ({"B", "4", "1000"})}
+            rows.AddRange(cluster(2).Select(Function(c) New String() {c.ToString(), cluster(0), cluster(1)}))
+        Next
+        Dim report = RunTrial(Function(n) n.P_425_ClustProps_2, 425, rows.ToArray(), Sub(p) Return)
+        ReportRun.AssertShows(report, -0.1111, 0.00005)
+        ReportRun.AssertShows(report, 2, 0.00005)
+        ReportRun.AssertShows(report, 0.25, 0.00005)
+    End Sub
+
+    ''' <summary>
+    ''' Cluster-randomized trial of rates (426): group A's clusters 4 and 6 events in 100 each, B's 2
+    ''' and 2: rates 0.05 and 0.02, ratio 2.5; cluster rates 0.04 0.06 and 0.02 0.02, pooled variance
+    ''' 0.0002 / 2, standard error 0.01, t = 0.03 / 0.01 = 3.
+    ''' </summary>
+    <Fact>
+    Public Sub ClusterTrialOfRates()
+        Dim report = RunTrial(Function(n) n.P_426_ClustRates_2, 426, {({"4", "A", "1", "100"}), ({"6", "A", "2", "100"}), ({"2", "B", "3", "100"}), ({"2", "B", "4", "100"})},
+            Sub(p) p.Textbox1(6).Text = "4")
+        ReportRun.AssertShows(report, 2.5, 0.00005)
+        ReportRun.AssertShows(report, 3, 0.00005)
+    End Sub
+
+    ''' <summary>Runs a cluster-randomized trial on the value (column 1), group (2) and cluster (3).</summary>
+    Private Shared Function RunTrial(ByVal item As Func(Of FENBEFEN.PassForm, ToolStripMenuItem), ByVal id As Integer, ByVal rows()() As String, ByVal setup As Action(Of FENBEFEN.PanelFrm)) As String
+        Return MultivariateTests.RunFromNavigator(rows, item, id,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(2).Text = "2"
+                p.Textbox1(3).Text = "3"
+                setup(p)
+            End Sub)
+    End Function
+
+    ''' <summary>
     ''' Builds the panel of a procedure that no menu item opens as SeriesBuilder.OpenEntryForm
     ''' builds a procedure's panel (the procedure table has no panel for it), sets it up and presses
     ''' its Run item on an empty sheet.
