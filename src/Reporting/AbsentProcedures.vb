@@ -298,27 +298,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 300.</summary>
-    Friend NotInheritable Class BoxCoxScatterReport
-        Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (BoxCoxScatterReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 301.</summary>
-    Friend NotInheritable Class BoxCoxAnalysis
-        Friend Sub RunAnalysis(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (BoxCoxAnalysis) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 302.</summary>
-    Friend NotInheritable Class BoxCoxReport
-        Friend Sub RunBoxCoxAnalysis(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (BoxCoxReport) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 304.</summary>
     Friend NotInheritable Class ReportGenerator
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

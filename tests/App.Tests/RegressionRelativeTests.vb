@@ -58,4 +58,55 @@ Public Class RegressionRelativeTests
         ReportRun.AssertShows(report, 98.0 * 700 / 715, 0.0000001)
     End Sub
 
+    ''' <summary>
+    ''' Box-Cox transformation of a single sample (300), 1 2 4 8 16 5: the profile log likelihood
+    ''' -n/2 log(SS / n) + (lambda - 1) sum log y is largest at lambda 0.0736 (-7.8880), its 95%
+    ''' limits, where it falls 3.8415 / 2 below, -0.8916 and 1.0422 (worked by a golden-section
+    ''' search and bisection outside the program); the transformed values go to column 2.
+    ''' </summary>
+    <Fact>
+    Public Sub BoxCoxOfASingleSample()
+        Dim report = MultivariateTests.RunFromNavigator({({"1"}), ({"2"}), ({"4"}), ({"8"}), ({"16"}), ({"5"})}, Function(n) n.P_300_BoxCox_1, 300,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(9).Text = "2"
+            End Sub)
+        ReportRun.AssertShows(report, 0.0736, 0.00005)
+        ReportRun.AssertShows(report, -7.888, 0.00005)
+        ReportRun.AssertShows(report, -0.8916, 0.00005)
+        ReportRun.AssertShows(report, 1.0422, 0.00005)
+        Assert.Equal("0", DesignTests.Column(2, 1))
+    End Sub
+
+    ''' <summary>
+    ''' Box-Cox transformation of one-way data (301): 1 2 3 in group a, 10 20 30 in b; the residuals
+    ''' about the group means give lambda 0.0252 (log likelihood -5.7428), worked as for 300.
+    ''' </summary>
+    <Fact>
+    Public Sub BoxCoxOfOneWayData()
+        Dim report = MultivariateTests.RunFromNavigator({({"1", "a"}), ({"2", "a"}), ({"3", "a"}), ({"10", "b"}), ({"20", "b"}), ({"30", "b"})}, Function(n) n.P_301_BoxCox1Way, 301,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(12).Text = "2"
+            End Sub)
+        ReportRun.AssertShows(report, 0.0252, 0.00005)
+        ReportRun.AssertShows(report, -5.7428, 0.00005)
+    End Sub
+
+    ''' <summary>
+    ''' Box-Cox transformation of a regression (302): y 1.2 1.9 3.5 4.1 7.0 8.2 on x 1 to 6; the
+    ''' least-squares residuals give lambda 0.3770 (log likelihood 7.0894), worked as for 300.
+    ''' </summary>
+    <Fact>
+    Public Sub BoxCoxOfARegression()
+        Dim rows()() As String = {({"1.2", "1"}), ({"1.9", "2"}), ({"3.5", "3"}), ({"4.1", "4"}), ({"7.0", "5"}), ({"8.2", "6"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_302_BoxCoxLinReg1, 302,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(12).Text = "2"
+            End Sub)
+        ReportRun.AssertShows(report, 0.377, 0.00005)
+        ReportRun.AssertShows(report, 7.0894, 0.00005)
+    End Sub
+
 End Class
