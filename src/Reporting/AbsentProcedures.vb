@@ -165,20 +165,6 @@ Namespace Reporting
         End Sub
     End Class
 
-    ''' <summary>Procedure 54.</summary>
-    Friend NotInheritable Class PlotReport
-        Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (PlotReport) is not in this build")
-        End Sub
-    End Class
-
-    ''' <summary>Procedure 61.</summary>
-    Friend NotInheritable Class RulerBuilder
-        Friend Sub BuildRulers(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
-            Throw New NotImplementedException("procedure " & procedureId & " (RulerBuilder) is not in this build")
-        End Sub
-    End Class
-
     ''' <summary>Procedure 84.</summary>
     Friend NotInheritable Class ReportBuilder3
         Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)

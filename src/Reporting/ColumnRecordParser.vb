@@ -6,7 +6,20 @@ Namespace Reporting
         Public Sub Parse(ByRef recordType As Integer, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
             Select Case recordType
                 Case 61
-                    Throw New NotImplementedException("layout 61 (ColumnRecordParser) is not in this build")
+                    ' Stepwise regression: the cells RulerBuilder.BuildRulers reads.
+                    text = "Variables"
+                    count = 7
+                    ReDim lines(count)
+                    With calculator
+                        .Push(160, 200)
+                        lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Y variable", "", 0)
+                        lines(2) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "X variables", "", 0, 3, 400)
+                        lines(7) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Weight variable", "", 0)
+                        lines(3) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Method (0 forward, 1 backward, 2 stepwise)", "2", 0, 0, 110)
+                        lines(4) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Probability to enter", "0.15", 0, 0, 110)
+                        lines(5) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Probability to remove", "0.15", 0, 0, 110)
+                        lines(6) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Decimals", "4", 0, 0, 110)
+                    End With
                 Case 63
                     PlotLayouts.CategoryPanel(FENBEFEN.Enums._ButtonType.ButtonParetoChart_73, text, count, lines, calculator)
                 Case 70

@@ -109,4 +109,47 @@ Public Class RegressionRelativeTests
         ReportRun.AssertShows(report, 7.0894, 0.00005)
     End Sub
 
+    ''' <summary>
+    ''' The data of the regression relatives: y 5.1 7.9 11.2 13.8 17.1 19.9 23.2 25.8 (column 1) on
+    ''' x1 1 to 8, x2 2 1 4 3 6 5 8 7 and x3 5 3 6 2 7 1 8 4 (columns 2 to 4).
+    ''' </summary>
+    Private Shared ReadOnly RegressionRows()() As String = Enumerable.Range(0, 8).Select(Function(i) New String() {
+        {"5.1", "7.9", "11.2", "13.8", "17.1", "19.9", "23.2", "25.8"}(i), CStr(i + 1), {"2", "1", "4", "3", "6", "5", "8", "7"}(i), {"5", "3", "6", "2", "7", "1", "8", "4"}(i)}).ToArray()
+
+    ''' <summary>
+    ''' All possible regressions (54) of y on x1, x2, x3 (least squares worked outside the program):
+    ''' the best single term x1, R-squared 0.999489, MSE 0.031905, Cp 34.285714 (against the full
+    ''' model's MSE 0.005); the best pair x1 x2, Cp 2.
+    ''' </summary>
+    <Fact>
+    Public Sub AllPossibleRegressionsBestModels()
+        Dim report = MultivariateTests.RunFromNavigator(RegressionRows, Function(n) n.P_054_APReg, 54,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(2).Text = ""
+                p.Textbox1(3).Text = "2 3 4"
+                p.Combobox1(4).Text = "0"
+            End Sub)
+        ReportRun.AssertShows(report, 0.999489, 0.0000005)
+        ReportRun.AssertShows(report, 0.031905, 0.0000005)
+        ReportRun.AssertShows(report, 34.285714, 0.0000005)
+        ReportRun.AssertShows(report, 2, 0.0000005)
+    End Sub
+
+    ''' <summary>
+    ''' Stepwise regression (61) of the same data: x1 enters, then x2 (partial F (SSE(x1) - SSE(x1,
+    ''' x2)) / MSE(x1, x2) = 42.8571 on 1 and 5 df); x3 adds nothing (F 0) and the model is x1 x2.
+    ''' </summary>
+    <Fact>
+    Public Sub StepwiseRegressionEntersTwoTerms()
+        Dim report = MultivariateTests.RunFromNavigator(RegressionRows, Function(n) n.P_061_SWReg, 61,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(2).Text = "2 3 4"
+            End Sub)
+        ReportRun.AssertShows(report, 42.8571, 0.00005)
+        Assert.Contains("Entered", report)
+        Assert.DoesNotContain("Removed", report)
+    End Sub
+
 End Class
