@@ -215,5 +215,131 @@ Module ProcedureSteps
         Return combos
     End Function
 
+    ''' <summary>
+    ''' A titled matrix, eight columns a block: its column names, then a row per row name.
+    ''' </summary>
+    Sub WriteMatrix(ByVal title As String, ByVal rowNames() As String, ByVal columnNames() As String, ByVal values(,) As Double, ByRef he As ReportTypes.HeType, ByRef rulers() As ReportTypes.RulerType)
+        WriteTitle(title, "", "", he, rulers)
+        For first As Integer = 1 To columnNames.Length - 1 Step 8
+            Dim last As Integer = Math.Min(first + 7, columnNames.Length - 1)
+            Dim heading As New List(Of Object) From {""}
+            For j As Integer = first To last
+                heading.Add(columnNames(j))
+            Next j
+            WriteHeading(heading.ToArray(), he)
+            For i As Integer = 1 To rowNames.Length - 1
+                Dim row As New List(Of Object) From {rowNames(i)}
+                For j As Integer = first To last
+                    row.Add(values(i, j))
+                Next j
+                WriteCells(row.ToArray(), he)
+            Next i
+        Next first
+        ReportPrinter.WriteBlankLine(he)
+    End Sub
+
+    ''' <summary>
+    ''' The rows the filter allows where every column of varNos holds a number and, when groupVarNo
+    ''' is not 0, that column a value: each row's numbers (0-based, in the order of varNos) into
+    ''' cases, its group value into groups and, when a list is given, its row into rowNumbers.
+    ''' Returns the count.
+    ''' </summary>
+    Function ReadCases(ByVal varNos() As Integer, ByVal groupVarNo As Integer, ByRef cases As List(Of Double()), ByRef groups As List(Of Object), Optional ByVal rowNumbers As List(Of Integer) = Nothing) As Integer
+        cases = New List(Of Double())
+        groups = New List(Of Object)
+        Dim cell As DataTypes.ValueType
+        cell.InternalType = FENBEFEN.Enums._InternalType.Numeric
+        Dim group As DataTypes.ValueType
+        group.VarNo = groupVarNo
+        group.InternalType = FENBEFEN.Enums._InternalType.TextOrNumeric
+        If groupVarNo > 0 Then CellWriter.PrepareVariable(group)
+        For row As Integer = 1 To CellWriter.GetCount()
+            If Not FilterEngine.IsRowAllowed(row) Then Continue For
+            Dim values(varNos.Length - 1) As Double
+            Dim complete As Boolean = True
+            For k As Integer = 0 To varNos.Length - 1
+                cell.VarNo = varNos(k)
+                cell.Row = row
+                Dim value As Object = CellWriter.GetValue(cell)
+                If cell.IsMissing OrElse Not IsNumeric(value) Then complete = False : Exit For
+                values(k) = CDbl(value)
+            Next k
+            Dim level As Object = Nothing
+            If complete AndAlso groupVarNo > 0 Then
+                group.Row = row
+                level = CellWriter.GetValue(group)
+                complete = Not group.IsMissing
+            End If
+            If complete Then
+                cases.Add(values)
+                groups.Add(level)
+                If rowNumbers IsNot Nothing Then rowNumbers.Add(row)
+            End If
+        Next row
+        Return cases.Count
+    End Function
+
+    ''' <summary>The means of the cases and their sums of squares and cross-products about them.</summary>
+    Function CrossProducts(ByVal cases As IEnumerable(Of Double()), ByVal size As Integer, ByRef means() As Double) As MathNet.Numerics.LinearAlgebra.Matrix(Of Double)
+        ReDim means(size - 1)
+        Dim n As Integer = 0
+        For Each values As Double() In cases
+            n += 1
+            For k As Integer = 0 To size - 1
+                means(k) += values(k)
+            Next k
+        Next values
+        For k As Integer = 0 To size - 1
+            means(k) /= Math.Max(n, 1)
+        Next k
+        Dim result = MathNet.Numerics.LinearAlgebra.Matrix(Of Double).Build.Dense(size, size)
+        For Each values As Double() In cases
+            For i As Integer = 0 To size - 1
+                For j As Integer = 0 To size - 1
+                    result(i, j) += (values(i) - means(i)) * (values(j) - means(j))
+                Next j
+            Next i
+        Next values
+        Return result
+    End Function
+
+    ''' <summary>The matrix with a row and a column 0 in front, as WriteMatrix counts from 1.</summary>
+    Function OneBased(ByVal matrix As MathNet.Numerics.LinearAlgebra.Matrix(Of Double)) As Double(,)
+        Dim result(matrix.RowCount, matrix.ColumnCount) As Double
+        For i As Integer = 0 To matrix.RowCount - 1
+            For j As Integer = 0 To matrix.ColumnCount - 1
+                result(i + 1, j + 1) = matrix(i, j)
+            Next j
+        Next i
+        Return result
+    End Function
+
+
+    ''' <summary>
+    ''' Wilks' lambda, Pillai's trace, the Hotelling-Lawley trace and Roy's largest root of an
+    ''' effect's hypothesis matrix h on q degrees of freedom against the error matrix e on errorDf,
+    ''' each with its F approximation, a row each under the effect's name.
+    ''' </summary>
+    Sub WriteMultivariateTests(ByVal effect As String, ByVal h As MathNet.Numerics.LinearAlgebra.Matrix(Of Double), ByVal e As MathNet.Numerics.LinearAlgebra.Matrix(Of Double), ByVal q As Integer, ByVal errorDf As Integer, ByVal valueFormat As String, ByRef he As ReportTypes.HeType)
+        Dim p As Integer = h.RowCount
+        Dim roots() As Double = e.Solve(h).Evd().EigenValues.Select(Function(z) z.Real).OrderByDescending(Function(z) z).ToArray()
+        Dim s As Integer = Math.Min(p, q)
+        Dim m As Double = (Math.Abs(p - q) - 1) / 2.0#, n As Double = (errorDf - p - 1) / 2.0#
+        Dim wilks As Double = e.Determinant() / (e + h).Determinant()
+        Dim pillai As Double = roots.Sum(Function(z) z / (1 + z))
+        Dim lawley As Double = roots.Sum()
+        Dim t As Double = If(p * p + q * q - 5 > 0, Math.Sqrt((p * p * q * q - 4) / (p * p + q * q - 5.0#)), 1.0#)
+        Dim raoDf2 As Double = (errorDf + q - (p + q + 1) / 2.0#) * t - (p * q - 2) / 2.0#
+        Dim r As Integer = Math.Max(p, q)
+        Dim rows(,) As Object = {{"Wilks' lambda", wilks, (1 - wilks ^ (1 / t)) / wilks ^ (1 / t) * raoDf2 / (p * q), p * q, raoDf2},
+            {"Pillai's trace", pillai, (2 * n + s + 1) / (2 * m + s + 1) * pillai / (s - pillai), s * (2 * m + s + 1), s * (2 * n + s + 1)},
+            {"Hotelling-Lawley trace", lawley, 2 * (s * n + 1) * lawley / (s * s * (2 * m + s + 1)), s * (2 * m + s + 1), 2 * (s * n + 1)},
+            {"Roy's largest root", roots(0), roots(0) * (errorDf - r + q) / r, r, errorDf - r + q}}
+        For k As Integer = 0 To 3
+            WriteCells(New Object() {If(k = 0, effect, ""), rows(k, 0), ValueFormatter.FormatValue(CDbl(rows(k, 1)), valueFormat), ValueFormatter.FormatValue(CDbl(rows(k, 2)), valueFormat), rows(k, 3), rows(k, 4),
+                ValueFormatter.FormatValue(1 - NormalDistribution.ComputeRatio(CDbl(rows(k, 2)), CDbl(rows(k, 3)), CDbl(rows(k, 4))), valueFormat)}, he)
+        Next k
+    End Sub
+
 End Module
 End Namespace
