@@ -49,46 +49,31 @@ Namespace Reporting
                         lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                     End With
                 Case 424
-                    ' Cluster-randomized trial: the cells ClusRand*Database reads.
-                    text = "Variables"
-                    count = 5
-                    ReDim lines(count)
-                    With calculator
-                        .Push(160, 200)
-                        lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Response variable", "", 0)
-                        lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group variable (two groups)", "", 0)
-                        lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Cluster variable", "", 0)
-                        lines(4) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Confidence level (%)", "95", 0, 0, 110)
-                        lines(5) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Decimals", "4", 0, 0, 110)
-                    End With
+                    ClusterTrialPanel(recordType, text, count, lines, calculator)
                 Case 425
-                    ' Cluster-randomized trial: the cells ClusRand*Database reads.
-                    text = "Variables"
-                    count = 5
-                    ReDim lines(count)
-                    With calculator
-                        .Push(160, 200)
-                        lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Response variable (1 an event)", "", 0)
-                        lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group variable (two groups)", "", 0)
-                        lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Cluster variable", "", 0)
-                        lines(4) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Confidence level (%)", "95", 0, 0, 110)
-                        lines(5) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Decimals", "4", 0, 0, 110)
-                    End With
+                    ClusterTrialPanel(recordType, text, count, lines, calculator)
                 Case 426
-                    ' Cluster-randomized trial: the cells ClusRand*Database reads.
-                    text = "Variables"
-                    count = 6
-                    ReDim lines(count)
-                    With calculator
-                        .Push(160, 200)
-                        lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Events variable", "", 0)
-                        lines(6) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Exposure variable", "", 0)
-                        lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group variable (two groups)", "", 0)
-                        lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Cluster variable", "", 0)
-                        lines(4) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Confidence level (%)", "95", 0, 0, 110)
-                        lines(5) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Decimals", "4", 0, 0, 110)
-                    End With
+                    ClusterTrialPanel(recordType, text, count, lines, calculator)
             End Select
+        End Sub
+
+        ''' <summary>
+        ''' The cluster-randomized trials' panel (424 means, 425 proportions, 426 rates): the cells
+        ''' ClusRandMeansDatabase.ReadTrial reads, with the exposure variable (426) in cell 6.
+        ''' </summary>
+        Private Sub ClusterTrialPanel(ByVal id As Integer, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
+            text = "Variables"
+            count = 6
+            ReDim lines(count)
+            With calculator
+                .Push(160, 200)
+                lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, {"Response variable", "Response variable (1 an event)", "Events variable"}(id - 424), "", 0)
+                If id = 426 Then lines(6) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Exposure variable", "", 0)
+                lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group variable (two groups)", "", 0)
+                lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Cluster variable", "", 0)
+                lines(4) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Confidence level (%)", "95", 0, 0, 110)
+                lines(5) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Decimals", "4", 0, 0, 110)
+            End With
         End Sub
     End Module
 

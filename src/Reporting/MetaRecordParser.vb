@@ -6,61 +6,11 @@ Namespace Reporting
         Public Sub Parse(ByRef recordType As Integer, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
             Select Case recordType
                 Case 300
-                    ' Box-Cox transformation: the cells BoxCoxReport.Analyze reads.
-                    text = "Variables"
-                    count = 12
-                    ReDim lines(count)
-                    With calculator
-                        .Push(160, 200)
-                        lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Y variable", "", 0)
-                        lines(2) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Shift (added before transforming)", "0", 0, 0, 110)
-                        lines(3) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Lowest lambda", "-2", 0, 0, 110)
-                        lines(4) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Highest lambda", "2", 0, 0, 110)
-                        lines(5) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Lambda step of the table", "0.5", 0, 0, 110)
-                        lines(6) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Confidence level (%)", "95", 0, 0, 110)
-                        lines(7) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Decimals", "4", 0, 0, 110)
-                        lines(8) = .BuildCheckBox("Log likelihood table", 1, 0)
-                        lines(9) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVarOutput_49, "Store the transformed values in", "", 0)
-                        lines(10) = .LinePlotCommand(PlotWriter.ChartState.Standard, 11, lines)
-                    End With
+                    BoxCoxPanel(recordType, text, count, lines, calculator)
                 Case 301
-                    ' Box-Cox transformation: the cells BoxCoxReport.Analyze reads.
-                    text = "Variables"
-                    count = 12
-                    ReDim lines(count)
-                    With calculator
-                        .Push(160, 200)
-                        lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Y variable", "", 0)
-                        lines(12) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group variable", "", 0)
-                        lines(2) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Shift (added before transforming)", "0", 0, 0, 110)
-                        lines(3) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Lowest lambda", "-2", 0, 0, 110)
-                        lines(4) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Highest lambda", "2", 0, 0, 110)
-                        lines(5) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Lambda step of the table", "0.5", 0, 0, 110)
-                        lines(6) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Confidence level (%)", "95", 0, 0, 110)
-                        lines(7) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Decimals", "4", 0, 0, 110)
-                        lines(8) = .BuildCheckBox("Log likelihood table", 1, 0)
-                        lines(9) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVarOutput_49, "Store the transformed values in", "", 0)
-                        lines(10) = .LinePlotCommand(PlotWriter.ChartState.Standard, 11, lines)
-                    End With
+                    BoxCoxPanel(recordType, text, count, lines, calculator)
                 Case 302
-                    ' Box-Cox transformation: the cells BoxCoxReport.Analyze reads.
-                    text = "Variables"
-                    count = 12
-                    ReDim lines(count)
-                    With calculator
-                        .Push(160, 200)
-                        lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Y variable", "", 0)
-                        lines(12) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "X variables", "", 0, 2, 400)
-                        lines(2) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Shift (added before transforming)", "0", 0, 0, 110)
-                        lines(3) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Lowest lambda", "-2", 0, 0, 110)
-                        lines(4) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Highest lambda", "2", 0, 0, 110)
-                        lines(5) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Lambda step of the table", "0.5", 0, 0, 110)
-                        lines(6) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Confidence level (%)", "95", 0, 0, 110)
-                        lines(7) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Decimals", "4", 0, 0, 110)
-                        lines(8) = .BuildCheckBox("Log likelihood table", 1, 0)
-                        lines(9) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVarOutput_49, "Store the transformed values in", "", 0)
-                        lines(10) = .LinePlotCommand(PlotWriter.ChartState.Standard, 11, lines)
-                    End With
+                    BoxCoxPanel(recordType, text, count, lines, calculator)
                 Case 303
                     text = "Variables"
                     count = 3
@@ -176,6 +126,32 @@ Namespace Reporting
                 Case 309
                     PlotLayouts.BarChartPanel(FENBEFEN.Enums._ButtonType.Button3DBarChart1_56, ReportWriter4.FormOption.One, "Group variable", text, count, lines, calculator)
             End Select
+        End Sub
+
+        ''' <summary>
+        ''' The Box-Cox transformations' panel (300 single sample, 301 one-way, 302 regression): the
+        ''' cells BoxCoxReport.Analyze reads, with the group variable (301) or the X variables (302) in
+        ''' cell 12.
+        ''' </summary>
+        Private Sub BoxCoxPanel(ByVal id As Integer, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
+            text = "Variables"
+            count = 12
+            ReDim lines(count)
+            With calculator
+                .Push(160, 200)
+                lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Y variable", "", 0)
+                If id = 301 Then lines(12) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group variable", "", 0)
+                If id = 302 Then lines(12) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "X variables", "", 0, 2, 400)
+                lines(2) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Shift (added before transforming)", "0", 0, 0, 110)
+                lines(3) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Lowest lambda", "-2", 0, 0, 110)
+                lines(4) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Highest lambda", "2", 0, 0, 110)
+                lines(5) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Lambda step of the table", "0.5", 0, 0, 110)
+                lines(6) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Confidence level (%)", "95", 0, 0, 110)
+                lines(7) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Decimals", "4", 0, 0, 110)
+                lines(8) = .BuildCheckBox("Log likelihood table", 1, 0)
+                lines(9) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVarOutput_49, "Store the transformed values in", "", 0)
+                lines(10) = .LinePlotCommand(PlotWriter.ChartState.Standard, 11, lines)
+            End With
         End Sub
     End Module
 

@@ -18,16 +18,8 @@ Friend NotInheritable Class PowerReport3
     Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
         On Error GoTo Failed
         ValueTools.LoadLabels(procedureId, Labels)
-        Dim levels(31, 2) As String
-        Dim factors As Integer = 0
-        For cell As Integer = 5 To 35
-            Dim words() As String = CStr(cells(cell).Values(0)).Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
-            If words.Length > 0 Then
-                factors += 1
-                levels(factors, 1) = If(words.Length > 1, words(0), "-1")
-                levels(factors, 2) = If(words.Length > 1, words(1), "1")
-            End If
-        Next
+        Dim levels(,) As String = Nothing
+        Dim factors As Integer = ProcedureSteps.ReadTwoLevelFactors(cells, 5, 35, levels)
         If factors = 0 Then
             MsgBox(StringTable.GetString(1119044))
             Exit Sub

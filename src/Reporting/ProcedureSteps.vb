@@ -198,6 +198,25 @@ Module ProcedureSteps
         Return order
     End Function
 
+    ''' <summary>
+    ''' The two-level factors of a design whose fields (cells first to last) are filled: factor f's
+    ''' low and high values, levels(f, 1) and levels(f, 2), are the first two words of its field
+    ''' (-1 and 1 where it holds fewer). Returns the number of factors.
+    ''' </summary>
+    Function ReadTwoLevelFactors(ByVal cells() As ReportTypes.CellRecord, ByVal first As Integer, ByVal last As Integer, ByRef levels(,) As String) As Integer
+        ReDim levels(last - first + 1, 2)
+        Dim factors As Integer = 0
+        For cell As Integer = first To last
+            Dim words() As String = CStr(cells(cell).Values(0)).Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
+            If words.Length > 0 Then
+                factors += 1
+                levels(factors, 1) = If(words.Length > 1, words(0), "-1")
+                levels(factors, 2) = If(words.Length > 1, words(1), "1")
+            End If
+        Next
+        Return factors
+    End Function
+
     ''' <summary>The name of a design's factor j: the letters A to Z, then X27, X28, ...</summary>
     Function FactorLetter(ByVal j As Integer) As String
         Return If(j <= 26, Chr(64 + j), "X" & j)

@@ -17,16 +17,8 @@ Friend NotInheritable Class ReportData
     Friend Sub BuildReport(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
         On Error GoTo Failed
         ValueTools.LoadLabels(procedureId, Labels)
-        Dim levels(7, 2) As String
-        Dim factors As Integer = 0
-        For cell As Integer = 7 To 13
-            Dim words() As String = CStr(cells(cell).Values(0)).Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
-            If words.Length > 0 Then
-                factors += 1
-                levels(factors, 1) = If(words.Length > 1, words(0), "-1")
-                levels(factors, 2) = If(words.Length > 1, words(1), "1")
-            End If
-        Next
+        Dim levels(,) As String = Nothing
+        Dim factors As Integer = ProcedureSteps.ReadTwoLevelFactors(cells, 7, 13, levels)
         If factors = 0 Then
             MsgBox(StringTable.GetString(1119044))
             Exit Sub
