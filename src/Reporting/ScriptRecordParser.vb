@@ -20,33 +20,9 @@ Namespace Reporting
                         lines(5) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                     End With
                 Case 312
-                    text = "Variables"
-                    count = 152
-                    ReDim lines(count)
-                    With calculator
-                        .Push(130, 110)
-                        lines(123) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "First variable", "", 0, 400, 0, 0, "", 0, 0, 0)
-                        lines(124) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Second variable", "", 0, 400, 0, 0, "", 0, 0, 0)
-                        lines(69) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Lower bound", "-1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                        lines(71) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Upper bound", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                        lines(70) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                        lines(151) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                        lines(152) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Probability decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                    End With
+                    MarginTestPanel(MarginTTests.Design.Paired, MarginTTests.Hypothesis.Equivalence, text, count, lines, calculator)
                 Case 313
-                    text = "Variables"
-                    count = 152
-                    ReDim lines(count)
-                    With calculator
-                        .Push(130, 110)
-                        lines(123) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "First variable", "", 0, 400, 0, 0, "", 0, 0, 0)
-                        lines(124) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Second variable", "", 0, 400, 0, 0, "", 0, 0, 0)
-                        lines(2) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Better (0 higher, 1 lower)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                        lines(69) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Margin", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                        lines(70) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                        lines(151) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                        lines(152) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Probability decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                    End With
+                    MarginTestPanel(MarginTTests.Design.Paired, MarginTTests.Hypothesis.NonInferiority, text, count, lines, calculator)
                 Case 314
                     PlotLayouts.BarChartPanel(FENBEFEN.Enums._ButtonType.Button3DBarChart1_56, ReportWriter4.FormOption.Two, "Group variable", text, count, lines, calculator)
                 Case 315
@@ -75,22 +51,7 @@ Namespace Reporting
                         lines(35) = .BuildButtonCommand(FENBEFEN.Enums._ButtonType.ButtonBoxPlot1_61, 36, lines, 0, 0, 0, 1, 1, 0, 0, 0)
                     End With
                 Case 317
-                    text = "Variables"
-                    count = 152
-                    ReDim lines(count)
-                    With calculator
-                        .Push(130, 110)
-                        lines(123) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "First variable", "", 0, 400, 0, 0, "", 0, 0, 0)
-                        lines(124) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Second variable", "", 0, 400, 0, 0, "", 0, 0, 0)
-                        lines(122) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Input (0 response and group, 1 two columns)", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                        lines(63) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Responses", "", 0, 3, 400, 0, 0, "", 0, 0)
-                        lines(126) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group variable", "", 0, 400, 0, 0, "", 0, 0, 0)
-                        lines(69) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Lower bound", "-1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                        lines(71) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Upper bound", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                        lines(70) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                        lines(151) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                        lines(152) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Probability decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                    End With
+                    MarginTestPanel(MarginTTests.Design.TwoSample, MarginTTests.Hypothesis.Equivalence, text, count, lines, calculator)
                 Case 318
                     text = "Variables"
                     count = 129
@@ -125,6 +86,44 @@ Namespace Reporting
                         lines(8) = .BuildCheckBox("Reverse order", 0, 0, 0, "", 0, 0)
                     End With
             End Select
+        End Sub
+
+        ''' <summary>
+        ''' The panel of a t test with a margin (MarginTTests: 312, 313, 317, 410-413), in the cells
+        ''' that MarginTTests reads: one sample's variables (63) and reference mean (149), or the two
+        ''' columns (123, 124), and for two samples the input kind (122), responses (63) and group
+        ''' variable (126); which direction is better (2) and the margin (69), or the equivalence
+        ''' bounds (69, 71); alpha (70) and the decimals of values and probabilities (151, 152).
+        ''' </summary>
+        Friend Sub MarginTestPanel(ByVal sampling As MarginTTests.Design, ByVal test As MarginTTests.Hypothesis, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
+            text = "Variables"
+            count = 152
+            ReDim lines(count)
+            With calculator
+                .Push(130, 110)
+                If sampling = MarginTTests.Design.OneSample Then
+                    lines(63) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                    lines(149) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Reference mean", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                Else
+                    lines(123) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "First variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                    lines(124) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Second variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                End If
+                If sampling = MarginTTests.Design.TwoSample Then
+                    lines(122) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Input (0 response and group, 1 two columns)", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                    lines(63) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Responses", "", 0, 3, 400, 0, 0, "", 0, 0)
+                    lines(126) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group variable", "", 0, 400, 0, 0, "", 0, 0, 0)
+                End If
+                If test = MarginTTests.Hypothesis.Equivalence Then
+                    lines(69) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Lower bound", "-1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                    lines(71) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Upper bound", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                Else
+                    lines(2) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Better (0 higher, 1 lower)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                    lines(69) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Margin", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                End If
+                lines(70) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                lines(151) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                lines(152) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Probability decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+            End With
         End Sub
     End Module
 
