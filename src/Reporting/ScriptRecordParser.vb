@@ -28,28 +28,7 @@ Namespace Reporting
                 Case 315
                     PlotLayouts.BarChartPanel(FENBEFEN.Enums._ButtonType.Button3DBarChart2_57, ReportWriter4.FormOption.Two, "Row labels", text, count, lines, calculator)
                 Case 316
-                    text = "Variables"
-                    count = 154
-                    ReDim lines(count)
-                    With calculator
-                        .Push(130, 110)
-                        lines(63) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Response variables", "", 0, 3, 400, 0, 0, "", 0, 0)
-                        lines(126) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Group variables", "", 0, 2, 400, 0, 0, "", 0, 0)
-                        lines(122) = .BuildCheckBox("Two columns instead", 0, 0, 0, "", 0, 0)
-                        lines(123) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "First column", "", 0, 400, 0, 0, "", 0, 0, 0)
-                        lines(124) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Second column", "", 0, 400, 0, 0, "", 0, 0, 0)
-                        lines(69) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Margin", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                        lines(2) = .BuildCheckBox("Margin above zero", 0, 0, 0, "", 0, 0)
-                        lines(142) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Confidence (%)", "95", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                        lines(70) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                        lines(75) = .BuildCheckBox("Mann-Whitney test", 1, 0, 0, "", 0, 0)
-                        lines(76) = .BuildCheckBox("Histograms", 0, 0, 0, "", 0, 0)
-                        lines(24) = .HistogramCommand(FENBEFEN.Enums._HistoPlotSubType.Regular, 25, lines)
-                        lines(77) = .BuildCheckBox("Probability plots", 0, 0, 0, "", 0, 0)
-                        lines(28) = .ProbabilityPlotCommand(FENBEFEN.Enums._ProbPlotSubType.FromProcedure, 29, lines)
-                        lines(78) = .BuildCheckBox("Box plots", 0, 0, 0, "", 0, 0)
-                        lines(35) = .BuildButtonCommand(FENBEFEN.Enums._ButtonType.ButtonBoxPlot1_61, 36, lines, 0, 0, 0, 1, 1, 0, 0, 0)
-                    End With
+                    TwoSampleMarginPanel("Margin above zero", text, count, lines, calculator)
                 Case 317
                     MarginTestPanel(MarginTTests.Design.TwoSample, MarginTTests.Hypothesis.Equivalence, text, count, lines, calculator)
                 Case 318
@@ -123,6 +102,37 @@ Namespace Reporting
                 lines(70) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                 lines(151) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                 lines(152) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Probability decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+            End With
+        End Sub
+
+        ''' <summary>
+        ''' The panel of the two-sample tests with a margin (316, 414): the responses (63) and group
+        ''' variables (126) or two columns (122 set, 123, 124), the margin (69) and the check box of
+        ''' its sign (2, captioned as the run reads it), confidence (142), alpha (70), the
+        ''' Mann-Whitney test (75) and the plots (76-78 with their buttons).
+        ''' </summary>
+        Friend Sub TwoSampleMarginPanel(ByVal marginSignCaption As String, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
+            text = "Variables"
+            count = 154
+            ReDim lines(count)
+            With calculator
+                .Push(130, 110)
+                lines(63) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Response variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                lines(126) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Group variables", "", 0, 2, 400, 0, 0, "", 0, 0)
+                lines(122) = .BuildCheckBox("Two columns instead", 0, 0, 0, "", 0, 0)
+                lines(123) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "First column", "", 0, 400, 0, 0, "", 0, 0, 0)
+                lines(124) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Second column", "", 0, 400, 0, 0, "", 0, 0, 0)
+                lines(69) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Margin", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                lines(2) = .BuildCheckBox(marginSignCaption, 0, 0, 0, "", 0, 0)
+                lines(142) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Confidence (%)", "95", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                lines(70) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                lines(75) = .BuildCheckBox("Mann-Whitney test", 1, 0, 0, "", 0, 0)
+                lines(76) = .BuildCheckBox("Histograms", 0, 0, 0, "", 0, 0)
+                lines(24) = .HistogramCommand(FENBEFEN.Enums._HistoPlotSubType.Regular, 25, lines)
+                lines(77) = .BuildCheckBox("Probability plots", 0, 0, 0, "", 0, 0)
+                lines(28) = .ProbabilityPlotCommand(FENBEFEN.Enums._ProbPlotSubType.FromProcedure, 29, lines)
+                lines(78) = .BuildCheckBox("Box plots", 0, 0, 0, "", 0, 0)
+                lines(35) = .BuildButtonCommand(FENBEFEN.Enums._ButtonType.ButtonBoxPlot1_61, 36, lines, 0, 0, 0, 1, 1, 0, 0, 0)
             End With
         End Sub
     End Module
