@@ -57,13 +57,8 @@ Namespace Reporting
                         .Push(130, 110)
                         lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Frequency variable", "", 0, 400, 0, 0, "", 0, 0, 0)
-                        lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Line width", "80", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                        lines(4) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Fence multiplier", "1.5", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                        lines(5) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Stems (0 chosen)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                        lines(6) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Leaf step (0 chosen, 1-4: 1 2 5 10)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                        lines(7) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Stem style (0-3)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                        lines(8) = .BuildCheckBox("Reverse order", 0, 0, 0, "", 0, 0)
                     End With
+                    StyleRecordParser.BuildStemLeafOptions(lines, calculator)
             End Select
         End Sub
 

@@ -13,13 +13,8 @@ Namespace Reporting
                         .Push(130, 110)
                         lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Left variable", "", 0, 400, 0, 0, "", 0, 0, 0)
                         lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Right variable", "", 0, 400, 0, 0, "", 0, 0, 0)
-                        lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Line width", "80", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                        lines(4) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Fence multiplier", "1.5", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                        lines(5) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Stems (0 chosen)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                        lines(6) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Leaf step (0 chosen, 1-4: 1 2 5 10)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                        lines(7) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Stem style (0-3)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                        lines(8) = .BuildCheckBox("Reverse order", 0, 0, 0, "", 0, 0)
                     End With
+                    BuildStemLeafOptions(lines, calculator)
                 Case 321
                     text = "Variables" & StringTable.GetString(233995) & "Options"
                     count = 251
@@ -58,6 +53,22 @@ Namespace Reporting
                     End With
                     BuildChartOptions(lines, calculator)
             End Select
+        End Sub
+
+        ''' <summary>
+        ''' The plot's options that both stem-and-leaf procedures (319, 320) read in cells 3 to 8,
+        ''' on the tab begun before: line width, fence multiplier, stems, leaf step, stem style and
+        ''' order.
+        ''' </summary>
+        Friend Sub BuildStemLeafOptions(ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
+            With calculator
+                lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Line width", "80", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                lines(4) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Fence multiplier", "1.5", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                lines(5) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Stems (0 chosen)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                lines(6) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Leaf step (0 chosen, 1-4: 1 2 5 10)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                lines(7) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Stem style (0-3)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                lines(8) = .BuildCheckBox("Reverse order", 0, 0, 0, "", 0, 0)
+            End With
         End Sub
 
         ''' <summary>
