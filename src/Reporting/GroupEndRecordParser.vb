@@ -38,7 +38,8 @@ Namespace Reporting
                     PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonErrorBarPlot1_67, False, True, text, count, lines, calculator)
                 Case 392
                     PlotLayouts.BoxPlotPanel(FENBEFEN.Enums._ButtonType.ButtonErrorBarPlot2_68, True, True, text, count, lines, calculator)
-                Case 395
+                Case 395, 396
+                    ' The two Passing-Bablok regressions; only 395's run reads the cusum test (45).
                     text = "Variables"
                     count = 109
                     ReDim lines(count)
@@ -53,29 +54,7 @@ Namespace Reporting
                         lines(41) = .BuildCheckBox("Summary", 1, 0, 0, "", 0, 0)
                         lines(42) = .BuildCheckBox("Estimates", 1, 0, 0, "", 0, 0)
                         lines(44) = .BuildCheckBox("Tau test", 1, 0, 0, "", 0, 0)
-                        lines(45) = .BuildCheckBox("Cusum test", 1, 0, 0, "", 0, 0)
-                        lines(50) = .BuildCheckBox("Data rows", 0, 0, 0, "", 0, 0)
-                        lines(100) = .BuildCheckBox("Regression plot", 0, 0, 0, "", 0, 0)
-                        lines(101) = .DemingRegressionCommand(FENBEFEN.Enums._PlotSubType.OneGroup, 102, lines)
-                        lines(106) = .BuildCheckBox("Groups in one plot", 0, 0, 0, "", 0, 0)
-                        lines(107) = .BuildCheckBox("Residual plot", 0, 0, 0, "", 0, 0)
-                        lines(108) = .ScatterPlotCommand(FENBEFEN.Enums._PlotSubType.ResidvsX, 109, lines)
-                    End With
-                Case 396
-                    text = "Variables"
-                    count = 109
-                    ReDim lines(count)
-                    With calculator
-                        .Push(130, 110)
-                        lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Y variable", "", 0, 400, 0, 0, "", 0, 0, 0)
-                        lines(13) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "X variable", "", 0, 400, 0, 0, "", 0, 0, 0)
-                        lines(20) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group variable", "", 0, 400, 0, 0, "", 0, 0, 0)
-                        lines(43) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Confidence (%)", "95", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                        lines(49) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                        lines(40) = .BuildCheckBox("Coefficients", 1, 0, 0, "", 0, 0)
-                        lines(41) = .BuildCheckBox("Summary", 1, 0, 0, "", 0, 0)
-                        lines(42) = .BuildCheckBox("Estimates", 1, 0, 0, "", 0, 0)
-                        lines(44) = .BuildCheckBox("Tau test", 1, 0, 0, "", 0, 0)
+                        If recordType = 395 Then lines(45) = .BuildCheckBox("Cusum test", 1, 0, 0, "", 0, 0)
                         lines(50) = .BuildCheckBox("Data rows", 0, 0, 0, "", 0, 0)
                         lines(100) = .BuildCheckBox("Regression plot", 0, 0, 0, "", 0, 0)
                         lines(101) = .DemingRegressionCommand(FENBEFEN.Enums._PlotSubType.OneGroup, 102, lines)
