@@ -247,12 +247,7 @@ Namespace Reporting
                         lines(139) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Least sensitivity or specificity", "0.9", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                         lines(16) = .BuildCheckBox("Plots", 0, 0, 0, "", 0, 0)
                     End With
-                Case 378
-                    Parse(377, text, count, lines, calculator)
-                    count = 164
-                    ReDim Preserve lines(count)
-                    lines(72) = calculator.BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Test alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                Case 379
+                Case 378, 379
                     Parse(377, text, count, lines, calculator)
                     count = 164
                     ReDim Preserve lines(count)
