@@ -53,13 +53,7 @@ Friend NotInheritable Class PlotTableReport
     ''' </summary>
     Sub WriteTable(ByVal title As String, ByVal subtitle As String, ByVal heads() As String, ByVal rows As List(Of Object()))
         ReportSettings.PageLayout.OutputWidth = rows.Count + 4
-        _document.Ptt.Title = title
-        _document.Ptt.Line1a = subtitle
-        _document.Ptt.Line1b = ""
-        _document.FirstSectionTitle = 1
-        _document.TitleRuler = _rulers(1)
-        ReportPrinter.WriteTitleBlock(_document)
-        ReportPrinter.ApplyTabStops(_rulers(2), _document)
+        ProcedureSteps.WriteTitle(title, subtitle, "", _document, _rulers)
         ReportPrinter.ApplyFormatting(_document, 1, 1)
         WriteLine(heads.Cast(Of Object).ToArray())
         ReportPrinter.ApplyFormatting(_document, 0, 0)
