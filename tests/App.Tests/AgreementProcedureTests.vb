@@ -6,17 +6,13 @@ Imports Reporting
 ''' </summary>
 Public Class AgreementProcedureTests
 
-    Private Shared Function Rows(ByVal columns()() As String) As String()()
-        Return Enumerable.Range(0, columns(0).Length).Select(Function(k) columns.Select(Function(c) c(k)).ToArray()).ToArray()
-    End Function
-
     ''' <summary>
     ''' 5.1 6.2 4.8 7.0 6.5 5.9 7.3 5.0 against groups 0 1 0 1 1 0 1 0: means 5.2 and 6.75, Pearson
     ''' r 0.877866, t = r sqrt(6 / (1 - r^2)) = 4.490082, two-sided probability 0.004148.
     ''' </summary>
     <Fact>
     Public Sub PointBiserialCorrelation()
-        Dim data = Rows({({"5.1", "6.2", "4.8", "7.0", "6.5", "5.9", "7.3", "5.0"}), ({"0", "1", "0", "1", "1", "0", "1", "0"})})
+        Dim data = ReportRun.Rows({({"5.1", "6.2", "4.8", "7.0", "6.5", "5.9", "7.3", "5.0"}), ({"0", "1", "0", "1", "1", "0", "1", "0"})})
         Dim report = MultivariateTests.RunFromNavigator(data, Function(n) n.P_303_PtBiserialCorr9, 303,
             Sub(p)
                 p.Textbox1(1).Text = "1"
@@ -35,7 +31,7 @@ Public Class AgreementProcedureTests
     ''' </summary>
     <Fact>
     Public Sub ConcordanceCorrelation()
-        Dim data = Rows({({"10.1", "11.3", "9.8", "12.5", "10.9", "11.7", "13.2", "9.5"}), ({"10.4", "11.0", "10.2", "12.9", "11.5", "11.4", "13.8", "9.9"})})
+        Dim data = ReportRun.Rows({({"10.1", "11.3", "9.8", "12.5", "10.9", "11.7", "13.2", "9.5"}), ({"10.4", "11.0", "10.2", "12.9", "11.5", "11.4", "13.8", "9.9"})})
         Dim report = MultivariateTests.RunFromNavigator(data, Function(n) n.P_121_LinsCCC, 121,
             Sub(p)
                 p.Textbox1(1).Text = "1"
@@ -54,7 +50,7 @@ Public Class AgreementProcedureTests
     ''' </summary>
     <Fact>
     Public Sub CochransQ()
-        Dim data = Rows({({"1", "1", "1", "0", "1", "1", "1", "0"}), ({"1", "0", "1", "1", "1", "0", "1", "0"}), ({"0", "0", "1", "0", "0", "0", "1", "0"})})
+        Dim data = ReportRun.Rows({({"1", "1", "1", "0", "1", "1", "1", "0"}), ({"1", "0", "1", "1", "1", "0", "1", "0"}), ({"0", "0", "1", "0", "0", "0", "1", "0"})})
         Dim report = MultivariateTests.RunFromNavigator(data, Function(n) n.P_305_CochransQ_2, 305,
             Sub(p)
                 p.Textbox1(1).Text = "1 2 3"
@@ -70,7 +66,7 @@ Public Class AgreementProcedureTests
     ''' </summary>
     <Fact>
     Public Sub MantelHaenszelTest()
-        Dim data = Rows({({"10", "6", "12"}), ({"5", "7", "4"}), ({"4", "3", "6"}), ({"8", "9", "6"})})
+        Dim data = ReportRun.Rows({({"10", "6", "12"}), ({"5", "7", "4"}), ({"4", "3", "6"}), ({"8", "9", "6"})})
         Dim report = MultivariateTests.RunFromNavigator(data, Function(n) n.P_070_MHTest_1, 70,
             Sub(p)
                 For k As Integer = 1 To 4
@@ -116,7 +112,7 @@ Public Class AgreementProcedureTests
     ''' </summary>
     <Fact>
     Public Sub BinaryDiagnosticTestOfClusters()
-        Dim data = Rows({({"3", "2", "0", "4", "1", "2"}), ({"3", "1", "0", "3", "1", "2"}), ({"1", "2", "4", "0", "3", "2"}), ({"1", "2", "2", "0", "3", "1"})})
+        Dim data = ReportRun.Rows({({"3", "2", "0", "4", "1", "2"}), ({"3", "1", "0", "3", "1", "2"}), ({"1", "2", "4", "0", "3", "2"}), ({"1", "2", "2", "0", "3", "1"})})
         Dim report = MultivariateTests.RunFromNavigator(data, Function(n) n.P_175_BinDiagClus1a, 175,
             Sub(p)
                 For k As Integer = 1 To 4

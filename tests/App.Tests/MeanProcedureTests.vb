@@ -51,7 +51,7 @@ Public Class MeanProcedureTests
 
     ''' <summary>Runs a t test with a margin on the two columns above, its cells set as given, six decimals shown.</summary>
     Private Shared Function RunMarginTest(ByVal item As Func(Of FENBEFEN.PassForm, ToolStripMenuItem), ByVal id As Integer, ParamArray settings() As String) As String
-        Dim rows()() As String = Enumerable.Range(0, 6).Select(Function(k) New String() {First(k), Second(k)}).ToArray()
+        Dim rows()() As String = ReportRun.Rows(First, Second)
         Return MultivariateTests.RunFromNavigator(rows, item, id,
             Sub(p)
                 For k As Integer = 0 To settings.Length - 1 Step 2

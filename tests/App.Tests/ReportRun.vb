@@ -53,6 +53,11 @@ Friend Module ReportRun
         Next
     End Sub
 
+    ''' <summary>The rows of the sheet that holds the given columns side by side (all of one length).</summary>
+    Function Rows(ByVal ParamArray columns()() As String) As String()()
+        Return Enumerable.Range(0, columns(0).Length).Select(Function(k) columns.Select(Function(c) c(k)).ToArray()).ToArray()
+    End Function
+
     ''' <summary>Passes when the report shows a number within tolerance of the expected one.</summary>
     Sub AssertShows(ByVal report As String, ByVal expected As Double, ByVal tolerance As Double)
         Dim shown = Regex.Matches(report, "-?\d+(\.\d+)?(E[-+]?\d+)?").Cast(Of Match).Select(Function(m) Double.Parse(m.Value, Globalization.CultureInfo.InvariantCulture))

@@ -9,10 +9,6 @@ Public Class TimeSeriesTests
     Private Shared ReadOnly Twelve() As String = {"12.1", "14.3", "11.8", "15.2", "13.7", "16.4", "12.9", "14.8", "17.1", "13.2", "15.9", "14.0"}
     Private Shared ReadOnly Seasonal() As String = {"12.0", "15.6", "10.1", "18.9", "13.5", "17.8", "11.2", "21.4", "15.1", "19.7", "12.6", "23.5", "16.2", "21.9", "13.8", "25.8"}
 
-    Private Shared Function Column(ByVal ParamArray columns()() As String) As String()()
-        Return Enumerable.Range(0, columns(0).Length).Select(Function(k) columns.Select(Function(c) c(k)).ToArray()).ToArray()
-    End Function
-
     ''' <summary>
     ''' Twelve values about their mean 14.283333: autocovariances with divisor 12, c0 2.548056,
     ''' r1 -0.378457, r2 0.364039; Ljung-Box Q(2) = 12 * 14 * (r1^2 / 11 + r2^2 / 10) = 4.413919,
@@ -21,7 +17,7 @@ Public Class TimeSeriesTests
     ''' </summary>
     <Fact>
     Public Sub Autocorrelations()
-        Dim report = MultivariateTests.RunFromNavigator(Column(Twelve), Function(n) n.P_035_AutoCorr_2, 35,
+        Dim report = MultivariateTests.RunFromNavigator(ReportRun.Rows(Twelve), Function(n) n.P_035_AutoCorr_2, 35,
             Sub(p)
                 p.Textbox1(1).Text = "1"
                 p.Combobox1(12).Text = "3"
@@ -47,7 +43,7 @@ Public Class TimeSeriesTests
     <Fact>
     Public Sub AutomaticArma()
         Dim values() As String = {"10.2", "11.5", "10.8", "12.1", "11.9", "12.7", "11.4", "10.9", "11.8", "12.5", "13.1", "12.2", "11.6", "12.9", "13.4", "12.8", "12.0", "11.7", "12.6", "13.0"}
-        Dim report = MultivariateTests.RunFromNavigator(Column(values), Function(n) n.P_036_AutoARMA_2, 36,
+        Dim report = MultivariateTests.RunFromNavigator(ReportRun.Rows(values), Function(n) n.P_036_AutoARMA_2, 36,
             Sub(p)
                 p.Textbox1(1).Text = "1"
                 p.Combobox1(5).Text = "1"
@@ -74,7 +70,7 @@ Public Class TimeSeriesTests
     <Fact>
     Public Sub CrossCorrelations()
         Dim second() As String = {"5.2", "6.1", "4.8", "7.3", "5.9", "7.8", "5.5", "6.4", "8.2", "5.1", "7.0", "6.3"}
-        Dim report = MultivariateTests.RunFromNavigator(Column(Twelve, second), Function(n) n.P_037_CrossCorr_2, 37,
+        Dim report = MultivariateTests.RunFromNavigator(ReportRun.Rows(Twelve, second), Function(n) n.P_037_CrossCorr_2, 37,
             Sub(p)
                 p.Textbox1(1).Text = "1"
                 p.Textbox1(2).Text = "2"
@@ -94,7 +90,7 @@ Public Class TimeSeriesTests
     ''' </summary>
     <Fact>
     Public Sub Decomposition()
-        Dim report = MultivariateTests.RunFromNavigator(Column(Seasonal), Function(n) n.P_038_TSDecomp_3, 38,
+        Dim report = MultivariateTests.RunFromNavigator(ReportRun.Rows(Seasonal), Function(n) n.P_038_TSDecomp_3, 38,
             Sub(p)
                 p.Textbox1(1).Text = "1"
                 p.Combobox1(5).Text = "4"
@@ -121,7 +117,7 @@ Public Class TimeSeriesTests
     ''' </summary>
     <Fact>
     Public Sub SimpleExponentialSmoothing()
-        Dim report = MultivariateTests.RunFromNavigator(Column(Twelve), Function(n) n.P_039_TSESH_2, 39,
+        Dim report = MultivariateTests.RunFromNavigator(ReportRun.Rows(Twelve), Function(n) n.P_039_TSESH_2, 39,
             Sub(p)
                 p.Textbox1(1).Text = "1"
                 p.Combobox1(11).Text = "2"
@@ -141,7 +137,7 @@ Public Class TimeSeriesTests
     ''' </summary>
     <Fact>
     Public Sub HoltSmoothing()
-        Dim report = MultivariateTests.RunFromNavigator(Column(Seasonal), Function(n) n.P_040_TSEST_2, 40,
+        Dim report = MultivariateTests.RunFromNavigator(ReportRun.Rows(Seasonal), Function(n) n.P_040_TSEST_2, 40,
             Sub(p)
                 p.Textbox1(1).Text = "1"
                 p.Combobox1(11).Text = "3"
@@ -163,7 +159,7 @@ Public Class TimeSeriesTests
     ''' </summary>
     <Fact>
     Public Sub WintersSmoothing()
-        Dim report = MultivariateTests.RunFromNavigator(Column(Seasonal), Function(n) n.P_041_TSESTS_2, 41,
+        Dim report = MultivariateTests.RunFromNavigator(ReportRun.Rows(Seasonal), Function(n) n.P_041_TSESTS_2, 41,
             Sub(p)
                 p.Textbox1(1).Text = "1"
                 p.Combobox1(3).Text = "4"
@@ -187,7 +183,7 @@ Public Class TimeSeriesTests
     ''' </summary>
     <Fact>
     Public Sub SpectralAnalysis()
-        Dim report = MultivariateTests.RunFromNavigator(Column(Twelve), Function(n) n.P_042_TSSA_3, 42,
+        Dim report = MultivariateTests.RunFromNavigator(ReportRun.Rows(Twelve), Function(n) n.P_042_TSSA_3, 42,
             Sub(p)
                 p.Textbox1(1).Text = "1"
                 p.Combobox1(9).Text = "3"
