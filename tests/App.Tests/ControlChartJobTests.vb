@@ -16,28 +16,17 @@ Public Class ControlChartJobTests
     Shared ReadOnly Counts()() As String = {({"2", "50"}), ({"3", "50"}), ({"2", "50"}), ({"4", "50"}), ({"3", "50"}), ({"2", "50"}), ({"3", "50"}), ({"16", "50"})}
 
     ''' <summary>
-    ''' Opens the chart's panel from its menu item, types the given text fields (cell, text, ...)
-    ''' and runs it. The variables charts start with subgroups across columns, 3 and 2 sigma lines
-    ''' and the summary, capability and out-of-limit sections; the attribute charts with 3 sigma
-    ''' limits and the out-of-limit section.
+    ''' The subgroups' columns C1 to C3 (cell 1), and any further fields given. The variables charts
+    ''' start with subgroups across columns, 3 and 2 sigma lines and the summary, capability and
+    ''' out-of-limit sections; the attribute charts with 3 sigma limits and the out-of-limit section.
     ''' </summary>
-    Private Shared Function RunChart(ByVal rows()() As String, ByVal item As Func(Of FENBEFEN.PassForm, ToolStripMenuItem), ByVal id As Integer, ParamArray fields() As String) As String
-        Return MultivariateTests.RunFromNavigator(rows, item, id,
-            Sub(p)
-                For k As Integer = 0 To fields.Length - 1 Step 2
-                    p.Textbox1(CInt(fields(k))).Text = fields(k + 1)
-                Next
-            End Sub)
-    End Function
-
-    ''' <summary>The subgroups' columns C1 to C3 (cell 1), and any further fields given.</summary>
     Private Shared Function RunSubgroups(ByVal item As Func(Of FENBEFEN.PassForm, ToolStripMenuItem), ByVal id As Integer, ParamArray more() As String) As String
-        Return RunChart(Subgroups, item, id, New String() {"1", "1 2 3"}.Concat(more).ToArray())
+        Return MultivariateTests.RunWithFields(Subgroups, item, id, New String() {"1", "1 2 3"}.Concat(more).ToArray())
     End Function
 
     ''' <summary>The attribute charts: the sample sizes in C2 (cell 1), the counts in C1 (cell 2).</summary>
     Private Shared Function RunCounts(ByVal item As Func(Of FENBEFEN.PassForm, ToolStripMenuItem), ByVal id As Integer) As String
-        Return RunChart(Counts, item, id, "1", "2", "2", "1")
+        Return MultivariateTests.RunWithFields(Counts, item, id, "1", "2", "2", "1")
     End Function
 
     ' Grand mean 10.327778, mean range 0.533333, mean s 0.274234, sigma from s-bar/c4 0.309440,
@@ -117,7 +106,7 @@ Public Class ControlChartJobTests
     Public Sub IndividualsChart329ShowsMovingRanges()
         ' C1 alone as the variable: mean 10.466667, moving ranges 0.3 0.6 0.2 0.5 0.9,
         ' their mean 0.5.
-        Dim report = RunChart(Subgroups, Function(n) n.P_329_IndMoveRangeChart1, 329, "208", "1")
+        Dim report = MultivariateTests.RunWithFields(Subgroups, Function(n) n.P_329_IndMoveRangeChart1, 329, "208", "1")
         ReportRun.AssertShows(report, 10.466667, 0.00001)
         ReportRun.AssertShows(report, 0.5, 0.00001)
     End Sub

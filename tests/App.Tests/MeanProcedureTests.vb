@@ -52,14 +52,7 @@ Public Class MeanProcedureTests
     ''' <summary>Runs a t test with a margin on the two columns above, its cells set as given, six decimals shown.</summary>
     Private Shared Function RunMarginTest(ByVal item As Func(Of FENBEFEN.PassForm, ToolStripMenuItem), ByVal id As Integer, ParamArray settings() As String) As String
         Dim rows()() As String = ReportRun.Rows(First, Second)
-        Return MultivariateTests.RunFromNavigator(rows, item, id,
-            Sub(p)
-                For k As Integer = 0 To settings.Length - 1 Step 2
-                    p.Textbox1(CInt(settings(k))).Text = settings(k + 1)
-                Next
-                p.Textbox1(151).Text = "6"
-                p.Textbox1(152).Text = "6"
-            End Sub)
+        Return MultivariateTests.RunWithFields(rows, item, id, settings.Concat({"151", "6", "152", "6"}).ToArray())
     End Function
 
     ''' <summary>

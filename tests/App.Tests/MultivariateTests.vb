@@ -29,6 +29,16 @@ Public Class MultivariateTests
         Return text
     End Function
 
+    ''' <summary>RunFromNavigator with the panel's text fields typed as given: cell, text, cell, text, ...</summary>
+    Friend Shared Function RunWithFields(ByVal rows()() As String, ByVal item As Func(Of FENBEFEN.PassForm, ToolStripMenuItem), ByVal id As Integer, ParamArray fields() As Object) As String
+        Return RunFromNavigator(rows, item, id,
+            Sub(p)
+                For k As Integer = 0 To fields.Length - 1 Step 2
+                    p.Textbox1(CInt(fields(k))).Text = CStr(fields(k + 1))
+                Next
+            End Sub)
+    End Function
+
     ''' <summary>
     ''' Canonical correlation (44) of (C1, C2) with (C3, C4, C5): canonical correlations 0.946456
     ''' and 0.539964; Wilks' lambda 0.073835, Rao's F 4.466982 on 6 and 10 df, p 0.018660.

@@ -8,12 +8,7 @@ Public Class PlotJobTests
 
     ''' <summary>Opens procedure id from its navigator item, types the fields (cell, text, ...) and runs it.</summary>
     Friend Shared Function Run(ByVal id As Integer, ByVal item As String, ByVal rows()() As String, ParamArray fields() As Object) As String
-        Return MultivariateTests.RunFromNavigator(rows, Function(n) CType(n.GetType().GetProperty(item, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).GetValue(n), ToolStripMenuItem), id,
-            Sub(p)
-                For k As Integer = 0 To fields.Length - 1 Step 2
-                    p.Textbox1(CInt(fields(k))).Text = CStr(fields(k + 1))
-                Next
-            End Sub)
+        Return MultivariateTests.RunWithFields(rows, Function(n) CType(n.GetType().GetProperty(item, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).GetValue(n), ToolStripMenuItem), id, fields)
     End Function
 
     ''' <summary>A line of the report's table: its cells as the report separates them.</summary>
