@@ -22,11 +22,12 @@ Module ConvergenceChecker
     ''' Reads the rows where the response, subject, covariates, class factors and random-effect
     ''' variables are all present (and the filter allows) into the subjects: their design rows go
     ''' to the scratch file, one record a subject, and the model's terms, column names and
-    ''' ordinary least-squares residual variance (the starting point) are set.
+    ''' ordinary least-squares residual variance (the starting point) are set. A subject of
+    ''' variable 0 and SubjectType 1 (procedure 201's) makes each row its own subject.
     ''' </summary>
     Sub CheckModelData(ByRef model As Analysis3.AnalysisData, ByRef panel As FENBEFEN.PanelFrm)
         Dim response As Factors.FactorType = If(model.YFactor.Var.VarNo > 0, model.YFactor, If(model.MxM.NumYVars > 0, model.MxM.YVars(1), model.YFactor))
-        If response.Var.VarNo < 1 OrElse model.SubjectVar.Var.VarNo < 1 Then
+        If response.Var.VarNo < 1 OrElse (model.SubjectVar.Var.VarNo < 1 AndAlso model.SubjectVar.SubjectType <> 1) Then
             model.ErrMsg = StringTable.GetString(997236)
             Exit Sub
         End If
@@ -54,7 +55,7 @@ Module ConvergenceChecker
         For row As Integer = 1 To CellWriter.GetCount()
             If Not FilterEngine.IsRowAllowed(row) Then Continue For
             Dim y As Object = ReadCell(response.Var.VarNo, row, False)
-            Dim subject As Object = ReadCell(model.SubjectVar.Var.VarNo, row, True)
+            Dim subject As Object = If(model.SubjectVar.Var.VarNo > 0, ReadCell(model.SubjectVar.Var.VarNo, row, True), CObj(row))
             If y Is Nothing OrElse subject Is Nothing Then Continue For
             Dim x(covariates.Count) As Double, keys(classes.Count) As String, zs As New Dictionary(Of Integer, Double)
             Dim complete As Boolean = True

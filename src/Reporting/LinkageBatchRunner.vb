@@ -53,6 +53,7 @@ Friend NotInheritable Class LinkageBatchRunner
         ' Each ErrMsg check stops the run before a later step uses a model that failed.
         If Len(SpecModel.ErrMsg) > 0 Then GoTo ShowErrMsg
         ModelDataLoader.BuildModelData(SpecModel, HLTExpr, Panel)
+        ConvergenceChecker.CheckModelData(SpecModel, Panel)
 
         If Len(SpecModel.ErrMsg) > 0 Then GoTo ShowErrMsg
         'This checks if ModelGeometry found completely crossed design.

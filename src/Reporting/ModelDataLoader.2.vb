@@ -105,7 +105,7 @@ Namespace Reporting
                 ' MathHelper.ReadDouble calls around it.
                 Dim TolStr As String = CStr(cells(201).Values(0))
                 .Tolerance = CDbl(TolStr)
-                .AModel.Iter = CInt(MathHelper.ReadDouble(cells(49).Values(0)))
+                .PJ.MaxIts = CInt(MathHelper.ReadDouble(cells(49).Values(0)))
                 .AModel.MaxIter = CInt(MathHelper.ReadDouble(cells(200).Values(0)))
                 .AModel.TolStr = MathHelper.ReadDouble(cells(198).Values(0))
                 .AModel.Tolerance = .Tolerance
@@ -131,8 +131,8 @@ Namespace Reporting
                 .SReq.Prec = 0.000006
                 .UseND = 0
                 .REMLHarmTol = CDbl(cells(21).Values(0))
-                .NDSubj = New Integer(2) {}
-                .NOBSp = New Integer(2) {}
+                .ClassVars = New Integer(2) {}
+                .ClassLevels = New Integer(2) {}
                 Dim XColN() As Integer = {0, 148, 203, 205, 211, 216, 220}
                 Dim XColL() As Integer = {0, 180, 204, 206, 212, 217, 221}
                 Dim FVars As String = ""
@@ -141,20 +141,20 @@ Namespace Reporting
                 For row = 1 To cells(28).Values(0)
                     FVars = FVars & cells(XColN(row)).Values(0) & StringTable.GetString(50054)
                 Next
-                Call CellWriter.ReadVariables(FVars, 0, 0, .FPred.NumNXVars, .FPred.XVars)
-                If (.FPred.NumNXVars > 0) Then
-                    For x1 = 1 To .FPred.NumNXVars
+                Call CellWriter.ReadVariables(FVars, 0, 0, .MxM.NumNXVars, .MxM.XVars)
+                If (.MxM.NumNXVars > 0) Then
+                    For x1 = 1 To .MxM.NumNXVars
                         covText = ""
                         ' The first of the six rows whose leading value matches the variable
                         ' supplies its text. When no row matches, the text stays empty.
                         For x = 1 To 6
                             j = SpecParser.ReadFirstValue(0, cells(XColN(x)).Values(0))
-                            If (j = .FPred.XVars(x1).Var.VarNo) Then
+                            If (j = .MxM.XVars(x1).Var.VarNo) Then
                                 covText = cells(XColL(x)).Values(0)
                                 Exit For
                             End If
                         Next
-                        ModelHelpers.SetCovariateText(covText, .FPred.XVars(x1).MxM.COV)
+                        ModelHelpers.SetCovariateText(covText, .MxM.XVars(x1).MxM.COV)
                     Next
                 End If
                 Call CellWriter.ReadVariables(cells(6).Values(0), 0, 0, numFound, found)
@@ -170,17 +170,17 @@ Namespace Reporting
                         .Y = CType(found(1).Clone(), Factors.FactorType)
                     Case 0
                     Case Else
-                        .Err = StringTable.GetString(1131802)
+                        .ErrMsg = StringTable.GetString(1131802)
                         Exit Sub
                 End Select
                 numFound = 0
-                .FPred.NumVars = .FPred.NumNXVars
-                ReDim .FPred.Mdl.Vars(.FPred.NumVars)
-                For eu = 1 To .FPred.NumNXVars
+                .MxM.NumVars = .MxM.NumNXVars
+                ReDim .MxM.Mdl.Vars(.MxM.NumVars)
+                For eu = 1 To .MxM.NumNXVars
                     ' Fixed = 1 marks continuous predictors; classification factors get Fixed = 2
                     ' below.
-                    .FPred.XVars(eu).Fixed = 1
-                    .FPred.Mdl.Vars(eu) = CType(.FPred.XVars(eu).Clone(), Factors.FactorType)
+                    .MxM.XVars(eu).Fixed = 1
+                    .MxM.Mdl.Vars(eu) = CType(.MxM.XVars(eu).Clone(), Factors.FactorType)
                 Next
                 Dim XColA() As Integer = {0, 130, 60, 149, 150, 151, 152}
                 Dim XColV() As Integer = {0, 4, 7, 10, 16, 19, 22}
@@ -238,67 +238,69 @@ Namespace Reporting
                     Next
                 End If
                 ' One extra classification factor with variable number 0 and subject type 1 always
-                ' goes in the last CVars slot, and ZeroVar indexes it. With 3 classes, CVars(1..3)
-                ' are the classes and CVars(4) is this factor, so ZeroVar = 4.
+                ' goes in the last CVars slot, and BIndex indexes it. With 3 classes, CVars(1..3)
+                ' are the classes and CVars(4) is this factor, so BIndex = 4. It is the subject:
+                ' each row its own.
                 Dim CurFac(1) As Factors.FactorType
                 CurFac(1).Var.VarNo = 0
                 numExtra = 0
-                .FPred.NumCXVars = numClass + numExtra + 1
-                .FPred.CVars = New Factors.FactorType(.FPred.NumCXVars) {}
+                .MxM.NumCXVars = numClass + numExtra + 1
+                .MxM.CVars = New Factors.FactorType(.MxM.NumCXVars) {}
                 If (numClass > 0) Then
                     For n = 1 To numClass
-                        .FPred.CVars(n) = CType(classItems(n).Clone(), Factors.FactorType)
+                        .MxM.CVars(n) = CType(classItems(n).Clone(), Factors.FactorType)
                     Next
                 End If
-                .ZeroVar = .FPred.NumCXVars
-                .NOBSp(0) = 0
+                .BIndex = .MxM.NumCXVars
+                .ClassLevels(0) = 0
                 CurFac(1).SubjectType = 1
-                .FPred.CVars(.ZeroVar) = CType(CurFac(1).Clone(), Factors.FactorType)
-                .FPred.NumVars = .FPred.NumVars + .FPred.NumCXVars
-                ReDim Preserve .FPred.Mdl.Vars(.FPred.NumVars)
+                .MxM.CVars(.BIndex) = CType(CurFac(1).Clone(), Factors.FactorType)
+                .SubjectVar = CurFac(1)
+                .MxM.NumVars = .MxM.NumVars + .MxM.NumCXVars
+                ReDim Preserve .MxM.Mdl.Vars(.MxM.NumVars)
                 ' Mdl.Vars is laid out as continuous predictors, then classification factors, then
                 ' the response. With 2 covariates and 3 classes, slots 1-2 are covariates, 3-6 are
                 ' factors and 7 is the response.
-                For n = 1 To .FPred.NumCXVars
-                    CellWriter.ResetFactor(.FPred.CVars(n))
-                    .FPred.CVars(n).Fixed = 2
-                    .FPred.CVars(n).Var.InternalType = _InternalType.TextOrNumeric
-                    .FPred.Mdl.Vars(n + .FPred.NumNXVars) = CType(.FPred.CVars(n).Clone(), Factors.FactorType)
+                For n = 1 To .MxM.NumCXVars
+                    CellWriter.ResetFactor(.MxM.CVars(n))
+                    .MxM.CVars(n).Fixed = 2
+                    .MxM.CVars(n).Var.InternalType = _InternalType.TextOrNumeric
+                    .MxM.Mdl.Vars(n + .MxM.NumNXVars) = CType(.MxM.CVars(n).Clone(), Factors.FactorType)
                 Next
-                .FPred.Mdl.NumXVars = .FPred.NumVars
-                If (.FPred.NumVars <= 0) Then
-                    .Err = StringTable.GetString(1131891)
+                .MxM.Mdl.NumXVars = .MxM.NumVars
+                If (.MxM.NumVars <= 0) Then
+                    .ErrMsg = StringTable.GetString(1131891)
                     Exit Sub
                 End If
-                Call CellWriter.ReadVariables(cells(1).Values(0), 0, 0, .FPred.NumYVars, .FPred.YVars)
-                If (.FPred.NumYVars > 0) Then
+                Call CellWriter.ReadVariables(cells(1).Values(0), 0, 0, .MxM.NumYVars, .MxM.YVars)
+                If (.MxM.NumYVars > 0) Then
                     ' Only the first response variable is kept, and YPos records its slot at the
                     ' end of Mdl.Vars.
-                    .FPred.NumYVars = 1
-                    .FPred.NumVars = .FPred.NumVars + 1
-                    ReDim Preserve .FPred.Mdl.Vars(.FPred.NumVars)
-                    .FPred.Mdl.Vars(.FPred.NumVars) = CType(.FPred.YVars(1).Clone(), Factors.FactorType)
-                    .FPred.YPos = .FPred.NumVars
+                    .MxM.NumYVars = 1
+                    .MxM.NumVars = .MxM.NumVars + 1
+                    ReDim Preserve .MxM.Mdl.Vars(.MxM.NumVars)
+                    .MxM.Mdl.Vars(.MxM.NumVars) = CType(.MxM.YVars(1).Clone(), Factors.FactorType)
+                    .MxM.YPos = .MxM.NumVars
                 Else
-                    .Err = StringTable.GetString(1132010)
+                    .ErrMsg = StringTable.GetString(1132010)
                     Exit Sub
                 End If
-                ReDim .FPred.Vt(.FPred.NumVars)
-                ReDim .FPred.Mdl.VLab(.FPred.NumVars)
-                .FPred.Mdl.VLab(0) = StringTable.GetString(387269)
-                .FPred.MaxColUsed = 0
-                ' FPred.MaxColUsed ends as the highest variable number among all model variables.
-                For iq = 1 To .FPred.NumVars
-                    .FPred.Mdl.VLab(iq) = ColumnWriter.FormatFactor(.FPred.Mdl.Vars(iq), .MaxReal, 0)
-                    .FPred.Vt(iq) = CType(.FPred.Mdl.Vars(iq).Var.Clone(), DataTypes.ValueType)
-                    If (.FPred.MaxColUsed < .FPred.Vt(iq).VarNo) Then .FPred.MaxColUsed = .FPred.Vt(iq).VarNo
+                ReDim .MxM.Vt(.MxM.NumVars)
+                ReDim .MxM.Mdl.VLab(.MxM.NumVars)
+                .MxM.Mdl.VLab(0) = StringTable.GetString(387269)
+                .MxM.MaxColUsed = 0
+                ' MxM.MaxColUsed ends as the highest variable number among all model variables.
+                For iq = 1 To .MxM.NumVars
+                    .MxM.Mdl.VLab(iq) = ColumnWriter.FormatFactor(.MxM.Mdl.Vars(iq), .MaxReal, 0)
+                    .MxM.Vt(iq) = CType(.MxM.Mdl.Vars(iq).Var.Clone(), DataTypes.ValueType)
+                    If (.MxM.MaxColUsed < .MxM.Vt(iq).VarNo) Then .MxM.MaxColUsed = .MxM.Vt(iq).VarNo
                 Next
                 ' The response sits in the last slot, so each earlier variable is compared with
                 ' it; a response also listed as a predictor stops here with an error naming it.
-                For n = 1 To .FPred.NumVars - 1
-                    x = .FPred.NumVars
-                    If (.FPred.Vt(x).VarNo = .FPred.Vt(n).VarNo) Then
-                        .Err = StringTable.GetString(1132099) & .FPred.Mdl.Vars(x).VarName & StringTable.GetString(1132144)
+                For n = 1 To .MxM.NumVars - 1
+                    x = .MxM.NumVars
+                    If (.MxM.Vt(x).VarNo = .MxM.Vt(n).VarNo) Then
+                        .ErrMsg = StringTable.GetString(1132099) & .MxM.Mdl.Vars(x).VarName & StringTable.GetString(1132144)
                         Exit Sub
                     End If
                 Next
@@ -311,11 +313,11 @@ Namespace Reporting
                 ' Any exception from model setup becomes the generic error text, and loading
                 ' stops.
                 Try
-                    Call ModelBuilder2.SetupModelFromLists(cells, 1, 1, XColA, XColF, 167, 8, 169, 100, modelText, .MxM.StartStrat)
+                    Call ModelBuilder2.SetupModelFromLists(cells, 1, 1, XColA, XColF, 167, 8, 169, 100, modelText, .SigRegModel.MaxOrder)
                     modelText = SpecParser.ProtectTokens(modelText)
                     .MxM.ModelText = modelText
                 Catch ex As Exception
-                    .Err = StringTable.GetString(1132251)
+                    .ErrMsg = StringTable.GetString(1132251)
                     Exit Sub
                 End Try
                 modelText = ""
@@ -339,18 +341,18 @@ Namespace Reporting
                         If (repeatedVar >= 1) Then
                             .GroupVar.Id = groupVarIds(1)
                             fgx = 0
-                            For n = 1 To data.FPred.NumVars
-                                If (.GroupVar.Id = data.FPred.Mdl.Vars(n).Var.VarNo) Then
-                                    If (data.FPred.Mdl.Vars(n).Fixed = 2) Then
+                            For n = 1 To data.MxM.NumVars
+                                If (.GroupVar.Id = data.MxM.Mdl.Vars(n).Var.VarNo) Then
+                                    If (data.MxM.Mdl.Vars(n).Fixed = 2) Then
                                         .GroupVar.Id = n
-                                        .GroupVar.Var = data.FPred.Mdl.Vars(n)
+                                        .GroupVar.Var = data.MxM.Mdl.Vars(n)
                                         fgx = 1
                                         Exit For
                                     End If
                                 End If
                             Next
                             If (fgx = 0) Then
-                                data.Err = StringTable.GetString(558355) & timeVar
+                                data.ErrMsg = StringTable.GetString(558355) & timeVar
                                 Exit Sub
                             End If
                         Else
@@ -359,20 +361,20 @@ Namespace Reporting
                     End With
                 Next
                 If (x = 0) Then
-                    .Err = StringTable.GetString(1132290)
+                    .ErrMsg = StringTable.GetString(1132290)
                     Exit Sub
                 End If
-                .NumCovs = x
+                .NumRepeated = x
                 ' AC was created with six slots; this trims it to the patterns actually filled.
                 ReDim Preserve .AC(x)
                 ' An error text left by factor setup aborts loading with that text.
-                Call ModelHelpers.ApplyFactor(.MxM, .FPred.NumVars, .FPred.Mdl.Vars)
+                Call ModelHelpers.ApplyFactor(.MxM, .MxM.NumVars, .MxM.Mdl.Vars)
                 If (Len(.MxM.Err) > 0) Then
-                    .Err = .MxM.Err
+                    .ErrMsg = .MxM.Err
                     Exit Sub
                 End If
                 For it = 1 To .SBlock
-                    Call ModelHelpers.ApplyFactor(.CovModel(it), .FPred.NumVars, .FPred.Mdl.Vars)
+                    Call ModelHelpers.ApplyFactor(.CovModel(it), .MxM.NumVars, .MxM.Mdl.Vars)
                     For iw = 1 To .CovModel(it).NumCustoms
                         ww = 0
                         For ib1 = 1 To .CovModel(it).CustList(iw).NumClasses
@@ -384,18 +386,18 @@ Namespace Reporting
                             End If
                         Next
                         If (ww = 0) Then
-                            .Err = StringTable.GetString(892678) & iw & StringTable.GetString(1132389) & .CovModel(it).ModelText & StringTable.GetString(1132434)
+                            .ErrMsg = StringTable.GetString(892678) & iw & StringTable.GetString(1132389) & .CovModel(it).ModelText & StringTable.GetString(1132434)
                             Exit Sub
                         End If
                     Next
                     If (Len(.CovModel(it).Err) > 0) Then
-                        .Err = .CovModel(it).Err
+                        .ErrMsg = .CovModel(it).Err
                         Exit Sub
                     End If
                 Next
                 ' Zero selects one log-likelihood form and any nonzero value selects the other.
-                .Solv = cells(12).Values(0)
-                If (.Solv = 0) Then
+                .MLiteral = cells(12).Values(0)
+                If (.MLiteral = 0) Then
                     .LLModelForm = StringTable.GetString(737141)
                 Else
                     .LLModelForm = StringTable.GetString(1132515)

@@ -46,38 +46,38 @@ Partial Module ModelDataLoader
 
 		NoteWriter.AppendText(panel.RichTextBox_Notes, StringTable.GetString(798081))
 
-		analysis.Info.NumRows.Total = CellWriter.GetCount()
-		If analysis.Info.NumRows.Total < 1 Then
-			analysis.Info.FormError = StringTable.GetString(1108433)
+		analysis.MxM.NumRows.Total = CellWriter.GetCount()
+		If analysis.MxM.NumRows.Total < 1 Then
+			analysis.MxM.FormError = StringTable.GetString(1108433)
 			Return
 		End If
 
-		ReDim analysis.Info.Mat.MinHold(analysis.Info.Mdl.NumXVars)
-		ReDim analysis.Info.Mat.MaxHold(analysis.Info.Mdl.NumXVars)
+		ReDim analysis.MxM.Mat.MinHold(analysis.MxM.Mdl.NumXVars)
+		ReDim analysis.MxM.Mat.MaxHold(analysis.MxM.Mdl.NumXVars)
 
 		xValue = 0.0
-		ReDim analysis.Info.XObs(analysis.Info.MaxColUsed)
+		ReDim analysis.MxM.XObs(analysis.MxM.MaxColUsed)
 		obs = 0
-		ReDim analysis.Info.Mdl.Cat(analysis.Info.NumCXVars)
-		ReDim analysis.Info.A.RowUsed(analysis.Info.NumRows.Total)
-		ReDim analysis.Info.A.RowNM(analysis.Info.NumRows.Total)
-		ReDim analysis.Info.A.Row(analysis.Info.NumRows.Total)
-		ReDim analysis.Info.A.RowNY(analysis.Info.NumRows.Total)
-		ReDim yValues(analysis.Info.NumRows.Total)
+		ReDim analysis.MxM.Mdl.Cat(analysis.MxM.NumCXVars)
+		ReDim analysis.MxM.A.RowUsed(analysis.MxM.NumRows.Total)
+		ReDim analysis.MxM.A.RowNM(analysis.MxM.NumRows.Total)
+		ReDim analysis.MxM.A.Row(analysis.MxM.NumRows.Total)
+		ReDim analysis.MxM.A.RowNY(analysis.MxM.NumRows.Total)
+		ReDim yValues(analysis.MxM.NumRows.Total)
 
-		analysis.Info.NumRows.Filtered = 0
-		analysis.Info.NumRows.FMissing = 0
-		analysis.Info.NumRows.XMissing = 0
-		analysis.Info.NumRows.YMissing = 0
-		analysis.Info.NumRows.Used = 0
+		analysis.MxM.NumRows.Filtered = 0
+		analysis.MxM.NumRows.FMissing = 0
+		analysis.MxM.NumRows.XMissing = 0
+		analysis.MxM.NumRows.YMissing = 0
+		analysis.MxM.NumRows.Used = 0
 
-		For row = 1 To analysis.Info.NumRows.Total
+		For row = 1 To analysis.MxM.NumRows.Total
 			If (row Mod 100) = 0 Then
 				Call ProgressReporter.DoEvents2()
 				NoteWriter.AppendText(panel.RichTextBox_Notes, StringTable.GetString(920181) & row)
 			End If
 			If FilterEngine.IsRowAllowed(row) Then
-				Call CellWriter.ReadRecord(row, analysis.Info.NumVars, analysis.Info.Vt, analysis.Info.XObs, anyMissing)
+				Call CellWriter.ReadRecord(row, analysis.MxM.NumVars, analysis.MxM.Vt, analysis.MxM.XObs, anyMissing)
 				If analysis.ResponseVar.Var.VarNo > 0 Then
 					analysis.ResponseVar.Var.Row = row
 					yValue = CellWriter.GetVariableValue(analysis.ResponseVar.Var)
@@ -94,8 +94,8 @@ Partial Module ModelDataLoader
 				xMissing = 0
 				yMissing = 0
 				If anyMissing <> 0 Then
-					For v = 1 To analysis.Info.Mdl.NumXVars
-						If analysis.Info.Vt(v).IsMissing Then
+					For v = 1 To analysis.MxM.Mdl.NumXVars
+						If analysis.MxM.Vt(v).IsMissing Then
 							xMissing = 1
 							Exit For
 						End If
@@ -103,7 +103,7 @@ Partial Module ModelDataLoader
 					' The Y column is checked only when every X is present. Either kind of missing
 					' value drops the row.
 					If xMissing = 0 Then
-						If analysis.Info.Vt(analysis.Info.YPos).IsMissing Then yMissing = 1
+						If analysis.MxM.Vt(analysis.MxM.YPos).IsMissing Then yMissing = 1
 					End If
 				End If
 
@@ -116,112 +116,112 @@ Partial Module ModelDataLoader
 					obsRec = template.Clone()
 					obsRec.Row = row
 					obsRec.YMissing = yMissing
-					ReDim obsRec.CI(analysis.Info.NumCXVars)
-					ReDim obsRec.X(analysis.Info.NumNXVars)
+					ReDim obsRec.CI(analysis.MxM.NumCXVars)
+					ReDim obsRec.X(analysis.MxM.NumNXVars)
 
-					analysis.Info.NumRows.Used = analysis.Info.NumRows.Used + 1
+					analysis.MxM.NumRows.Used = analysis.MxM.NumRows.Used + 1
 					' obs and NumRows.Used advance together, so RowUsed, RowNM and Row hold the
 					' same list of rows.
-					analysis.Info.A.RowUsed(obs) = row
-					analysis.Info.A.RowNM(analysis.Info.NumRows.Used) = row
-					analysis.Info.A.Row(analysis.Info.NumRows.Used) = row
-					If analysis.Info.NumNXVars > 0 Then
-						For k = 1 To analysis.Info.NumNXVars
-							xVal = analysis.Info.XObs(analysis.Info.Mdl.Vars(k).Var.VarNo)
-							analysis.Info.Mdl.Vars(k).Mean += xVal
-							analysis.Info.Mdl.Vars(k).MeanCnt += 1.0
+					analysis.MxM.A.RowUsed(obs) = row
+					analysis.MxM.A.RowNM(analysis.MxM.NumRows.Used) = row
+					analysis.MxM.A.Row(analysis.MxM.NumRows.Used) = row
+					If analysis.MxM.NumNXVars > 0 Then
+						For k = 1 To analysis.MxM.NumNXVars
+							xVal = analysis.MxM.XObs(analysis.MxM.Mdl.Vars(k).Var.VarNo)
+							analysis.MxM.Mdl.Vars(k).Mean += xVal
+							analysis.MxM.Mdl.Vars(k).MeanCnt += 1.0
 							obsRec.X(k) = xVal
 							' The first used row seeds the min and max, and later rows only widen
 							' them.
 							If obs > 1 Then
-								If xVal < analysis.Info.Mat.MinHold(k) Then
-									analysis.Info.Mat.MinHold(k) = xVal
+								If xVal < analysis.MxM.Mat.MinHold(k) Then
+									analysis.MxM.Mat.MinHold(k) = xVal
 								End If
-								If xVal > analysis.Info.Mat.MaxHold(k) Then
-									analysis.Info.Mat.MaxHold(k) = xVal
+								If xVal > analysis.MxM.Mat.MaxHold(k) Then
+									analysis.MxM.Mat.MaxHold(k) = xVal
 								End If
 							Else
-								analysis.Info.Mat.MinHold(k) = xVal
-								analysis.Info.Mat.MaxHold(k) = xVal
+								analysis.MxM.Mat.MinHold(k) = xVal
+								analysis.MxM.Mat.MaxHold(k) = xVal
 							End If
 						Next k
 					End If
-					If analysis.Info.NumCXVars > 0 Then
-						For k = 1 To analysis.Info.NumCXVars
-							varIndex = k + analysis.Info.NumNXVars
+					If analysis.MxM.NumCXVars > 0 Then
+						For k = 1 To analysis.MxM.NumCXVars
+							varIndex = k + analysis.MxM.NumNXVars
 							' For SubjectType 1 each used row becomes its own level, numbered 1,
 							' 2, 3 in reading order.
-							If analysis.Info.Mdl.Vars(varIndex).SubjectType = 1 Then
-								analysis.Info.Mdl.Cat(k).NumC += 1
-								numC = analysis.Info.Mdl.Cat(k).NumC
-								ReDim Preserve analysis.Info.Mdl.Cat(k).C(numC)
-								analysis.Info.Mdl.Cat(k).C(numC) = numC
+							If analysis.MxM.Mdl.Vars(varIndex).SubjectType = 1 Then
+								analysis.MxM.Mdl.Cat(k).NumC += 1
+								numC = analysis.MxM.Mdl.Cat(k).NumC
+								ReDim Preserve analysis.MxM.Mdl.Cat(k).C(numC)
+								analysis.MxM.Mdl.Cat(k).C(numC) = numC
 							Else
-								colNo = analysis.Info.Mdl.Vars(varIndex).Var.VarNo
-								LogLinearModelHelpers.AddUniqueObject(analysis.Info.XObs(colNo), analysis.Info.Mdl.Vars(varIndex).Var.DataType, analysis.Info.Mdl.Cat(k).NumC, analysis.Info.Mdl.Cat(k).C, obsRec.CI(k))
+								colNo = analysis.MxM.Mdl.Vars(varIndex).Var.VarNo
+								LogLinearModelHelpers.AddUniqueObject(analysis.MxM.XObs(colNo), analysis.MxM.Mdl.Vars(varIndex).Var.DataType, analysis.MxM.Mdl.Cat(k).NumC, analysis.MxM.Mdl.Cat(k).C, obsRec.CI(k))
 							End If
 						Next k
 					End If
 				Else
 					' Every rejected row is counted here, whatever was missing.
-					analysis.Info.NumRows.XMissing = analysis.Info.NumRows.XMissing + 1
+					analysis.MxM.NumRows.XMissing = analysis.MxM.NumRows.XMissing + 1
 				End If
 			Else
-				analysis.Info.NumRows.Filtered = analysis.Info.NumRows.Filtered + 1
+				analysis.MxM.NumRows.Filtered = analysis.MxM.NumRows.Filtered + 1
 			End If
 		Next row
-		If analysis.Info.NumRows.Used < 2 Then
-			analysis.Info.FormError = StringTable.GetString(1143962)
+		If analysis.MxM.NumRows.Used < 2 Then
+			analysis.MxM.FormError = StringTable.GetString(1143962)
 			Return
 		End If
-		For i = 1 To analysis.Info.NumNXVars
-			If analysis.Info.Mdl.Vars(i).MeanCnt > 0.0 Then
-				analysis.Info.Mdl.Vars(i).Mean = analysis.Info.Mdl.Vars(i).Mean / analysis.Info.Mdl.Vars(i).MeanCnt
+		For i = 1 To analysis.MxM.NumNXVars
+			If analysis.MxM.Mdl.Vars(i).MeanCnt > 0.0 Then
+				analysis.MxM.Mdl.Vars(i).Mean = analysis.MxM.Mdl.Vars(i).Mean / analysis.MxM.Mdl.Vars(i).MeanCnt
 			End If
 			' Equal min and max means the variable is constant over the used rows, and the fit
 			' cannot use it.
-			If analysis.Info.Mat.MinHold(i) = analysis.Info.Mat.MaxHold(i) Then
-				analysis.Info.FormError = StringTable.GetString(1108614) & analysis.Info.Mdl.VLab(i) & StringTable.GetString(1108691)
+			If analysis.MxM.Mat.MinHold(i) = analysis.MxM.Mat.MaxHold(i) Then
+				analysis.MxM.FormError = StringTable.GetString(1108614) & analysis.MxM.Mdl.VLab(i) & StringTable.GetString(1108691)
 				Return
 			End If
 		Next i
-		analysis.Info.Nobs = obs
+		analysis.MxM.Nobs = obs
 		' Trims yValues to the used rows before the distinct values are collected.
 		ReDim Preserve yValues(obs)
 
 		ProgressReporter.GetUniqueValues(obs, yValues, analysis.NumUnique, analysis.UniqueValues)
-		ReDim Preserve analysis.Info.A.RowUsed(obs)
-		ReDim Preserve analysis.Info.A.RowNM(analysis.Info.NumRows.Used)
-		ReDim Preserve analysis.Info.A.Row(analysis.Info.NumRows.Used)
-		ReDim Preserve analysis.Info.A.RowNY(analysis.Info.NumRows.YMissing)
+		ReDim Preserve analysis.MxM.A.RowUsed(obs)
+		ReDim Preserve analysis.MxM.A.RowNM(analysis.MxM.NumRows.Used)
+		ReDim Preserve analysis.MxM.A.Row(analysis.MxM.NumRows.Used)
+		ReDim Preserve analysis.MxM.A.RowNY(analysis.MxM.NumRows.YMissing)
 		'''''''''''''''''''''''''''''''''''''''''''''''''''
 		' Add variables for the categorical independent factors
 		' Get lengths of variables
 		''''''''''''''''''''''''''''''''''''''''''''''''''''
-		For i = 1 To analysis.Info.NumCXVars
-			idx = i + analysis.Info.NumNXVars
-			ColumnWriter.TabulateCategories(analysis.Info.Mdl.Cat(i).NumC, analysis.Info.Mdl.Cat(i).C, analysis.Info.Mdl.Cat(i).CI, analysis.Info.Mdl.Cat(i).CIS, analysis.Info.Mdl.Vars(idx).Var)
-			analysis.Info.Mdl.Vars(idx).NumLevels = analysis.Info.Mdl.Cat(i).NumC
+		For i = 1 To analysis.MxM.NumCXVars
+			idx = i + analysis.MxM.NumNXVars
+			ColumnWriter.TabulateCategories(analysis.MxM.Mdl.Cat(i).NumC, analysis.MxM.Mdl.Cat(i).C, analysis.MxM.Mdl.Cat(i).CI, analysis.MxM.Mdl.Cat(i).CIS, analysis.MxM.Mdl.Vars(idx).Var)
+			analysis.MxM.Mdl.Vars(idx).NumLevels = analysis.MxM.Mdl.Cat(i).NumC
 		Next i
-		RegressionSolver.SetCategoryLevels(1, analysis.Info.NumNXVars, analysis.Info.NumCXVars, analysis.Info.YPos, catType, analysis.Info.Mdl)
+		RegressionSolver.SetCategoryLevels(1, analysis.MxM.NumNXVars, analysis.MxM.NumCXVars, analysis.MxM.YPos, catType, analysis.MxM.Mdl)
 		' Any form errors?
-		If Len(analysis.Info.FormError) > 0 Then
-			analysis.Info.Mdl.FormError = analysis.Info.FormError
+		If Len(analysis.MxM.FormError) > 0 Then
+			analysis.MxM.Mdl.FormError = analysis.MxM.FormError
 			Return
 		End If
 
-		ReDim analysis.Rows(analysis.Info.NumRows.Used)
+		ReDim analysis.Rows(analysis.MxM.NumRows.Used)
 
-		yVarNo = analysis.Info.YVars(1).Var.VarNo
+		yVarNo = analysis.MxM.YVars(1).Var.VarNo
 		sumX = 0.0
 		sumSqX = 0.0
 		obsCount = 0.0
 
 		' The second pass reads RowNM in the same order as the first, so obs here equals the row's
 		' position in that first pass.
-		For obs = 1 To analysis.Info.NumRows.Used
-			row = analysis.Info.A.RowNM(obs)
-			CellWriter.ReadRecord(row, analysis.Info.NumVars, analysis.Info.Vt, analysis.Info.XObs, anyMissing)
+		For obs = 1 To analysis.MxM.NumRows.Used
+			row = analysis.MxM.A.RowNM(obs)
+			CellWriter.ReadRecord(row, analysis.MxM.NumVars, analysis.MxM.Vt, analysis.MxM.XObs, anyMissing)
 			If analysis.ResponseVar.Var.VarNo > 0 Then
 				analysis.ResponseVar.Var.Row = row
 				yValue = CellWriter.GetVariableValue(analysis.ResponseVar.Var)
@@ -229,26 +229,26 @@ Partial Module ModelDataLoader
 				yValue = row
 			End If
 			With analysis.Rows(obs)
-				ReDim .CodeIndex(analysis.Info.NumCXVars)
-				ReDim .X(analysis.Info.NumNXVars)
+				ReDim .CodeIndex(analysis.MxM.NumCXVars)
+				ReDim .X(analysis.MxM.NumNXVars)
 				.CodeIndex(0) = row
 				.Row = row
-				.X(0) = analysis.Info.XObs(yVarNo)
+				.X(0) = analysis.MxM.XObs(yVarNo)
 				.Y = yValue
 				obsCount = obsCount + 1.0
 				sumX = sumX + .X(0)
 				sumSqX = sumSqX + .X(0) * .X(0)
-				For k = 1 To analysis.Info.NumNXVars
-					.X(k) = analysis.Info.XObs(analysis.Info.Mdl.Vars(k).Var.VarNo)
+				For k = 1 To analysis.MxM.NumNXVars
+					.X(k) = analysis.MxM.XObs(analysis.MxM.Mdl.Vars(k).Var.VarNo)
 				Next k
-				For k = 1 To analysis.Info.NumCXVars
-					varIndex = k + analysis.Info.NumNXVars
-					If analysis.Info.Mdl.Vars(varIndex).SubjectType <> 1 Then
-						colNo = analysis.Info.Mdl.Vars(varIndex).Var.VarNo
-						If IsNumeric(analysis.Info.XObs(colNo)) Then
-							analysis.Info.XObs(colNo) = MathHelper.ReadDouble(analysis.Info.XObs(colNo))
+				For k = 1 To analysis.MxM.NumCXVars
+					varIndex = k + analysis.MxM.NumNXVars
+					If analysis.MxM.Mdl.Vars(varIndex).SubjectType <> 1 Then
+						colNo = analysis.MxM.Mdl.Vars(varIndex).Var.VarNo
+						If IsNumeric(analysis.MxM.XObs(colNo)) Then
+							analysis.MxM.XObs(colNo) = MathHelper.ReadDouble(analysis.MxM.XObs(colNo))
 						End If
-						LogLinearModelHelpers.AddUniqueObject(analysis.Info.XObs(colNo), analysis.Info.Mdl.Vars(varIndex).Var.DataType, analysis.Info.Mdl.Cat(k).NumC, analysis.Info.Mdl.Cat(k).C, catIndex)
+						LogLinearModelHelpers.AddUniqueObject(analysis.MxM.XObs(colNo), analysis.MxM.Mdl.Vars(varIndex).Var.DataType, analysis.MxM.Mdl.Cat(k).NumC, analysis.MxM.Mdl.Cat(k).C, catIndex)
 						.CodeIndex(k) = catIndex
 					Else
 						.CodeIndex(k) = obs
@@ -271,11 +271,11 @@ Partial Module ModelDataLoader
 			analysis.S_Square = 1.0
 		End If
 
-		analysis.NumGroups = analysis.Info.Mdl.Cat(analysis.BIndex).NumC
+		analysis.NumGroups = analysis.MxM.Mdl.Cat(analysis.BIndex).NumC
 		' Only class variable 1 is handled. With none, it counts as a single level.
 		For row = 1 To 1
 			If analysis.ClassVars(row) > 0 Then
-				analysis.ClassLevels(row) = analysis.Info.Mdl.Cat(analysis.ClassVars(row)).NumC
+				analysis.ClassLevels(row) = analysis.MxM.Mdl.Cat(analysis.ClassVars(row)).NumC
 			Else
 				analysis.ClassLevels(row) = 1
 			End If
@@ -284,7 +284,7 @@ Partial Module ModelDataLoader
 		'  Compute number of values in the design matrix in this block for each
 		'  Response variable and every class variable.
 		ReDim analysis.Groups(analysis.NumGroups)
-		For row = 1 To analysis.Info.NumRows.Used
+		For row = 1 To analysis.MxM.NumRows.Used
 			' CodeIndex(BIndex) is the row's blocking level, which must lie in 1..NumGroups.
 			k = analysis.Rows(row).CodeIndex(analysis.BIndex)
 			analysis.Groups(k).NumObs = analysis.Groups(k).NumObs + 1
@@ -357,13 +357,13 @@ Partial Module ModelDataLoader
 			End With
 		Next i
 
-		For k = 1 To analysis.Info.NumCXVars
-			With analysis.Info.Mdl.Vars(k + analysis.Info.NumNXVars)
-				numCat = analysis.Info.Mdl.Cat(k).NumC
+		For k = 1 To analysis.MxM.NumCXVars
+			With analysis.MxM.Mdl.Vars(k + analysis.MxM.NumNXVars)
+				numCat = analysis.MxM.Mdl.Cat(k).NumC
 				.MxM.Class_Item.NumCat = numCat
 				ReDim .MxM.Class_Item.Cat(numCat)
 				For colNo = 1 To numCat
-					.MxM.Class_Item.Cat(colNo) = analysis.Info.Mdl.Cat(k).C(colNo)
+					.MxM.Class_Item.Cat(colNo) = analysis.MxM.Mdl.Cat(k).C(colNo)
 					' The base label is matched case-insensitively, and the last match wins.
 					If (UCase(.MxM.Class_Item.Cat(colNo)) = UCase(.MxM.Class_Item.Base)) Then
 						.MxM.Class_Item.BaseId = colNo

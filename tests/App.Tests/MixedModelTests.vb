@@ -99,4 +99,35 @@ Public Class MixedModelTests
         ReportRun.AssertShows(report, 2.277778, 0.00001)
     End Sub
 
+    ''' <summary>
+    ''' The mixed model without repeated measures (201), each row its own subject: groups A, B, C
+    ''' (column 1, a factor row) and the covariate of column 2 (a covariate row) for the response of
+    ''' column 3, by restricted maximum likelihood, which here is the analysis of covariance (by
+    ''' hand): the pooled within-group slope Sxy / Sxx = 23 / 14 = 1.642857, the residual sum of
+    ''' squares 0.778571 over 8 degrees of freedom, variance 0.097321; the group intercepts less
+    ''' their mean 1.440476 are 0.202381 (A), 1.038095 (B), -1.240476 (C); the covariate's F
+    ''' (23^2 / 14) / 0.097321 = 776.513761 and the groups' 54.358060 (from the residual sum of
+    ''' squares of the covariate alone).
+    ''' </summary>
+    <Fact>
+    Public Sub NoRepeatedMeasuresCovariance()
+        Dim x() As Integer = {1, 2, 3, 4, 2, 3, 5, 6, 1, 3, 4, 6}
+        Dim y() As String = {"3.1", "4.9", "6.2", "8.8", "6.0", "7.1", "10.9", "12.2", "2.0", "5.1", "6.8", "9.9"}
+        Dim rows As String()() = Enumerable.Range(0, 12).Select(Function(i) {"ABC".Substring(i \ 4, 1), CStr(x(i)), y(i)}).ToArray()
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_201_MixModNoRM, 201,
+            Sub(p)
+                p.Textbox1(1).Text = "3"
+                p.Textbox1(130).Text = "1"
+                p.Textbox1(28).Text = "1"
+                p.Textbox1(148).Text = "2"
+            End Sub)
+        ReportRun.AssertShows(report, 1.642857, 0.000001)
+        ReportRun.AssertShows(report, 0.097321, 0.000001)
+        ReportRun.AssertShows(report, 1.440476, 0.000001)
+        ReportRun.AssertShows(report, 1.038095, 0.000001)
+        ReportRun.AssertShows(report, -1.240476, 0.000001)
+        ReportRun.AssertShows(report, 776.5138, 0.0001)
+        ReportRun.AssertShows(report, 54.3581, 0.0001)
+    End Sub
+
 End Class
