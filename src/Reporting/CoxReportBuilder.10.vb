@@ -37,7 +37,7 @@ Namespace Reporting
 				_cellValues(1) = _currentIndex
 				' Row 0 is the null model, with zero terms and the null log likelihood.
 				If _currentIndex = 0 Then
-					_cellValues(3) = ValueFormatter.FormatValue(_analysis.NullLogLike, _labels(6))
+					_cellValues(3) = ValueFormatter.FormatValue(_analysis.LogLike0, _labels(6))
 					_adjustedValue = 0
 					_cellValues(2) = _currentIndex
 				Else
@@ -45,12 +45,12 @@ Namespace Reporting
 					_cellValues(3) = ValueFormatter.FormatValue(_poissonSummaries(_currentIndex).LogLike, _labels(6))
 					' A model whose log likelihood does not exceed the null model's reports 0, so
 					' the value is never negative.
-					If _analysis.NullLogLike < _poissonSummaries(_currentIndex).LogLike Then
-						' Pseudo R-squared is 1 - exp((2 / (NullWeight + ModelWeight)) *
-						' (NullLogLike - LogLike)). For example, with a weight total of 100, a
+					If _analysis.LogLike0 < _poissonSummaries(_currentIndex).LogLike Then
+						' Pseudo R-squared is 1 - exp((2 / (NumDeaths + NumCensored)) *
+						' (LogLike0 - LogLike)). For example, with 100 deaths and censored rows, a
 						' null log likelihood of -60 and a model log likelihood of -50, it is 1 -
 						' exp(-0.2), about 0.181.
-						_adjustedValue = 1 - Exp((2 / (_analysis.NullWeight + _analysis.ModelWeight)) * (_analysis.NullLogLike - _poissonSummaries(_currentIndex).LogLike))
+						_adjustedValue = 1 - Exp((2 / (_analysis.NumDeaths + _analysis.NumCensored)) * (_analysis.LogLike0 - _poissonSummaries(_currentIndex).LogLike))
 					Else
 						_adjustedValue = 0
 					End If

@@ -34,14 +34,14 @@ Namespace Reporting
                 _analysis.LogLike = _model.LogLike
                 _analysis.LogLike0 = _model.LogLike0
                 If _analysis.LogLike0 < _analysis.LogLike Then
-                    ' Pseudo R-squared over n = NumFailed + NumCensored. For example, LL0 = -100,
+                    ' Pseudo R-squared over n = NumDeaths + NumCensored. For example, LL0 = -100,
                     ' LL = -90 and n = 50 give 2/50 * -10 = -0.4, exp(-0.4) = 0.670, so the value
                     ' is 0.330.
-                    _analysis._adjustedValue = 1 - Math.Exp(2.0# / (_analysis.NumFailed + _analysis.NumCensored) * (_analysis.LogLike0 - _analysis.LogLike))
+                    _analysis.RSquared = 1 - Math.Exp(2.0# / (_analysis.NumDeaths + _analysis.NumCensored) * (_analysis.LogLike0 - _analysis.LogLike))
                 Else
                     ' This also covers a fit that is no better than the null model, so the value
                     ' is never negative.
-                    _analysis._adjustedValue = 0.0#
+                    _analysis.RSquared = 0.0#
                 End If
                 CoxRegressionMethods.ComputeBaselineHazard(_analysis, _records, _model, _panel)
                 CoxRegressionMethods.ComputeResiduals(_analysis, _records, _model, _panel)
@@ -158,9 +158,9 @@ Namespace Reporting
                 _analysis.Iterations = _model.Iterations
                 _analysis.LogLike = _model.LogLike
                 If _analysis.LogLike0 < _analysis.LogLike Then
-                    _analysis._adjustedValue = 1 - Math.Exp(2.0# / (_analysis.NumFailed + _analysis.NumCensored) * (_analysis.LogLike0 - _analysis.LogLike))
+                    _analysis.RSquared = 1 - Math.Exp(2.0# / (_analysis.NumDeaths + _analysis.NumCensored) * (_analysis.LogLike0 - _analysis.LogLike))
                 Else
-                    _analysis._adjustedValue = 0.0#
+                    _analysis.RSquared = 0.0#
                 End If
                 CoxRegressionMethods.ComputeBaselineHazard(_analysis, _records, _model, _panel)
                 CoxRegressionMethods.ComputeResiduals(_analysis, _records, _model, _panel)

@@ -54,7 +54,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
 
 
         ' Failed and censored counts are shown together as one figure.
-        ReportPrinter.WriteCells(StringTable.GetString(959022), 0, _analysis.StrataCount, 0, StringTable.GetString(959063), 0, _analysis.FailedCount + _analysis.CensoredCount, 0, _document)
+        ReportPrinter.WriteCells(StringTable.GetString(959022), 0, _analysis.StrataCount, 0, StringTable.GetString(959063), 0, _analysis.NumDeaths + _analysis.NumCensored, 0, _document)
         ReportPrinter.WriteCells(StringTable.GetString(959104), 0, _analysis.IndependentCount, 0, StringTable.GetString(959127), 0, _model.NumActiveXs, 0, _document)
         ReportPrinter.WriteCells(StringTable.GetString(959166), 0, _analysis.MaxIterations, 0, StringTable.GetString(809744), 0, _model.Iterations, 0, _document)
         ReportPrinter.WriteCells(StringTable.GetString(950035), 0, _analysis.MaxStepHalvings, 0, StringTable.GetString(959193), 0, _analysis.IterationLimit, _columnGap, _document)
@@ -70,7 +70,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
         Else
             _caption = StringTable.GetString(950532)
         End If
-        ReportPrinter.WriteCells(StringTable.GetString(959300), 0, ValueFormatter.FormatValue(_analysis.LogLikelihood, _labels(6)), _columnGap, StringTable.GetString(959341), 0, _caption, 0, _document)
+        ReportPrinter.WriteCells(StringTable.GetString(959300), 0, ValueFormatter.FormatValue(_analysis.LogLike, _labels(6)), _columnGap, StringTable.GetString(959341), 0, _caption, 0, _document)
 
         Call ReportPrinter.WriteBlankLine(_document)
 
@@ -79,14 +79,14 @@ Partial Friend NotInheritable Class CoxReportBuilder
     Private Sub WriteReport()
 
         Call ReportPrinter.AddSectionEntry(36, 36, _sectionCount, _sections)
-        ReportSettings.PageLayout.OutputWidth = 7 + _analysis.SingleTermModels.NumTerms
+        ReportSettings.PageLayout.OutputWidth = 7 + _analysis.DataSet.NumTerms
         _lineCount = 0
         _document.FirstSectionTitle = 1
 
         ' Rows run from 0 to NumTerms + 1, so there are always at least two. Row 0 is the
-        ' LogLikelihood0 row, rows 1 to NumTerms read Terms(1) through Terms(NumTerms), and the
+        ' LogLike0 row, rows 1 to NumTerms read Terms(1) through Terms(NumTerms), and the
         ' last row reports the full model.
-        For _termIndex = 0 To _analysis.SingleTermModels.NumTerms + 1
+        For _termIndex = 0 To _analysis.DataSet.NumTerms + 1
 
             ' Headings are written before the first row and again after each page-limit reset.
             If _lineCount = 0 Then
@@ -116,27 +116,27 @@ Partial Friend NotInheritable Class CoxReportBuilder
                 _degreesFreedom = _model.NumActiveXs
                 _cellValues(1) = StringTable.GetString(951013)
                 _cellValues(2) = _degreesFreedom
-                _cellValues(3) = ValueFormatter.FormatValue(-2# * _analysis.LogLikelihood0, _labels(6))
+                _cellValues(3) = ValueFormatter.FormatValue(-2# * _analysis.LogLike0, _labels(6))
                 ' Abs keeps the statistic non-negative whichever log-likelihood is larger. For
-                ' example, LogLikelihood = -100 and LogLikelihood0 = -112 give 2 × 12 = 24 on
+                ' example, LogLike = -100 and LogLike0 = -112 give 2 × 12 = 24 on
                 ' NumActiveXs degrees of freedom.
-                _chiSquare = 2.0# * Math.Abs(_analysis.LogLikelihood - _analysis.LogLikelihood0)
+                _chiSquare = 2.0# * Math.Abs(_analysis.LogLike - _analysis.LogLike0)
                 _pValue = 1.0# - NormalDistribution.ComputeLogRatio(_chiSquare, _degreesFreedom)
                 _cellValues(4) = ValueFormatter.FormatValue(_chiSquare, _labels(3))
                 _cellValues(5) = ValueFormatter.FormatValue(_pValue, _labels(5))
-            ElseIf _termIndex = _analysis.SingleTermModels.NumTerms + 1 Then
+            ElseIf _termIndex = _analysis.DataSet.NumTerms + 1 Then
                 _cellValues(1) = StringTable.GetString(951032)
                 _degreesFreedom = _model.NumActiveXs
                 _cellValues(2) = _degreesFreedom
-                _cellValues(3) = ValueFormatter.FormatValue(-2# * _analysis.LogLikelihood, _labels(6))
+                _cellValues(3) = ValueFormatter.FormatValue(-2# * _analysis.LogLike, _labels(6))
             Else
-                _degreesFreedom = _analysis.SingleTermModels.Terms(_termIndex).NumDF
-                _cellValues(1) = _analysis.SingleTermModels.Terms(_termIndex).NameCase
+                _degreesFreedom = _analysis.DataSet.Terms(_termIndex).NumDF
+                _cellValues(1) = _analysis.DataSet.Terms(_termIndex).NameCase
                 _cellValues(2) = _degreesFreedom
-                _cellValues(3) = ValueFormatter.FormatValue(-2# * _analysis.SingleTermModels.Terms(_termIndex).LogLike, _labels(6))
-                ' Each term's log-likelihood is compared with the full model's LogLikelihood,
+                _cellValues(3) = ValueFormatter.FormatValue(-2# * _analysis.DataSet.Terms(_termIndex).LogLike, _labels(6))
+                ' Each term's log-likelihood is compared with the full model's LogLike,
                 ' using that term's own NumDF.
-                _chiSquare = 2.0# * Math.Abs(_analysis.SingleTermModels.Terms(_termIndex).LogLike - _analysis.LogLikelihood)
+                _chiSquare = 2.0# * Math.Abs(_analysis.DataSet.Terms(_termIndex).LogLike - _analysis.LogLike)
                 _pValue = 1.0# - NormalDistribution.ComputeLogRatio(_chiSquare, _degreesFreedom)
                 _cellValues(4) = ValueFormatter.FormatValue(_chiSquare, _labels(3))
                 _cellValues(5) = ValueFormatter.FormatValue(_pValue, _labels(5))
@@ -153,7 +153,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
             ' Resetting the count makes the next pass reprint the headings. The reset is skipped
             ' from the last term onward, so the closing full-model row never starts a page by
             ' itself.
-            If _lineCount = ReportSettings.PageLayout.PageLimit And _termIndex < _analysis.SingleTermModels.NumTerms Then
+            If _lineCount = ReportSettings.PageLayout.PageLimit And _termIndex < _analysis.DataSet.NumTerms Then
                 _lineCount = 0
             End If
         Next _termIndex

@@ -9,13 +9,13 @@ Partial Friend NotInheritable Class CoxReportBuilder
         TabNum = 37
         SubTable = 37
 		ReportPrinter.AddSectionEntry((TabNum), (SubTable), _sectionCount, _sections)
-        ReportSettings.PageLayout.OutputWidth = 7 + _analysis.FullModel.NumTerms
+        ReportSettings.PageLayout.OutputWidth = 7 + _analysis.DataSet.NumTerms
 		_lineCount = 0
 		_document.FirstSectionTitle = 1
 		
 		' Row 0 is the null model, rows 1 to NumTerms are the single terms, and row NumTerms + 1
 		' is the full model, so Terms is read only from index 1.
-		For _termIndex = 0 To _analysis.FullModel.NumTerms + 1
+		For _termIndex = 0 To _analysis.DataSet.NumTerms + 1
 			
 			If _lineCount = 0 Then
 				_document.TitleRuler = _rulers(14)
@@ -38,28 +38,28 @@ Partial Friend NotInheritable Class CoxReportBuilder
 				_cellValues(1) = StringTable.GetString(951013)
 				_cellValues(2) = _model.NumActiveXs
 				
-                _cellValues(3) = ValueFormatter.FormatValue(_analysis.NullLogLike, _labels(6))
+                _cellValues(3) = ValueFormatter.FormatValue(_analysis.LogLike0, _labels(6))
 				_cellValues(4) = ValueFormatter.FormatValue(0.0, _labels(13))
 				_cellValues(5) = ValueFormatter.FormatValue(_analysis.RSquared, _labels(13))
-			ElseIf _termIndex = _analysis.FullModel.NumTerms + 1 Then 
+			ElseIf _termIndex = _analysis.DataSet.NumTerms + 1 Then 
 				_cellValues(1) = StringTable.GetString(951032)
 				_degreesFreedom = _model.NumActiveXs
                 _cellValues(2) = _degreesFreedom
-                _cellValues(3) = ValueFormatter.FormatValue(_analysis.FullLogLike, _labels(6))
+                _cellValues(3) = ValueFormatter.FormatValue(_analysis.LogLike, _labels(6))
                 ' This row mirrors the null-model row: all of RSquared is kept and nothing lost.
                 _cellValues(4) = ValueFormatter.FormatValue(_analysis.RSquared, _labels(13))
                 _cellValues(5) = ValueFormatter.FormatValue(0.0, _labels(13))
 			Else
-				_degreesFreedom = _analysis.FullModel.Terms(_termIndex).NumDF
-				_cellValues(1) = _analysis.FullModel.Terms(_termIndex).NameCase
+				_degreesFreedom = _analysis.DataSet.Terms(_termIndex).NumDF
+				_cellValues(1) = _analysis.DataSet.Terms(_termIndex).NameCase
                 _cellValues(2) = _degreesFreedom
-                _cellValues(3) = ValueFormatter.FormatValue(_analysis.FullModel.Terms(_termIndex).LogLike, _labels(6))
+                _cellValues(3) = ValueFormatter.FormatValue(_analysis.DataSet.Terms(_termIndex).LogLike, _labels(6))
 
                 ' The R-squared of the model without the term, against the null model: 0 unless the
-                ' term's log-likelihood is above the null model's, with n = NumEvents +
+                ' term's log-likelihood is above the null model's, with n = NumDeaths +
                 ' NumCensored; e.g. n = 100, null -200, term -195 gives 1 - exp(0.02 * -5) = 0.0952.
-                If (_analysis.NullLogLike < _analysis.FullModel.Terms(_termIndex).LogLike) Then
-                    _adjustedValue = 1 - Math.Exp(2 / (_analysis.NumEvents + _analysis.NumCensored) * (_analysis.NullLogLike - _analysis.FullModel.Terms(_termIndex).LogLike))
+                If (_analysis.LogLike0 < _analysis.DataSet.Terms(_termIndex).LogLike) Then
+                    _adjustedValue = 1 - Math.Exp(2 / (_analysis.NumDeaths + _analysis.NumCensored) * (_analysis.LogLike0 - _analysis.DataSet.Terms(_termIndex).LogLike))
                 Else
                     _adjustedValue = 0
                 End If
@@ -80,7 +80,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
 			
 			' Headings are reprinted only while at least two rows remain, so the last two rows
 			' never start a fresh page.
-			If _lineCount = ReportSettings.PageLayout.PageLimit And _termIndex < _analysis.FullModel.NumTerms Then
+			If _lineCount = ReportSettings.PageLayout.PageLimit And _termIndex < _analysis.DataSet.NumTerms Then
 				_lineCount = 0
 			End If
 		Next
@@ -126,8 +126,8 @@ Partial Friend NotInheritable Class CoxReportBuilder
 
             _cellValues(5) = ValueFormatter.FormatValue(_poissonDetails(_currentIndex).LogLike, _labels(6))
 
-            If (_analysis.FullLogLike < _poissonDetails(_currentIndex).LogLike) Then
-                _adjustedValue = 1 - Math.Exp(2 / (_analysis.NumEvents + _analysis.NumCensored) * (_analysis.FullLogLike - _poissonDetails(_currentIndex).LogLike))
+            If (_analysis.LogLike < _poissonDetails(_currentIndex).LogLike) Then
+                _adjustedValue = 1 - Math.Exp(2 / (_analysis.NumDeaths + _analysis.NumCensored) * (_analysis.LogLike - _poissonDetails(_currentIndex).LogLike))
             Else
                 _adjustedValue = 0
             End If
@@ -136,13 +136,13 @@ Partial Friend NotInheritable Class CoxReportBuilder
 			
             ' A Varin of 0 means no term entered on this step, so the cell is left empty.
             If _poissonDetails(_currentIndex).Varin > 0 Then
-                _cellValues(7) = _analysis.FullModel.Terms(_poissonDetails(_currentIndex).Varin).NameCase
+                _cellValues(7) = _analysis.DataSet.Terms(_poissonDetails(_currentIndex).Varin).NameCase
             End If
 
             ' A removed term is named only when Action is not 1.
             If _poissonDetails(_currentIndex).Action <> 1 Then
                 If _poissonDetails(_currentIndex).VarOut > 0 Then
-                    _cellValues(8) = _analysis.FullModel.Terms(_poissonDetails(_currentIndex).VarOut).NameCase
+                    _cellValues(8) = _analysis.DataSet.Terms(_poissonDetails(_currentIndex).VarOut).NameCase
                 End If
             End If
 

@@ -1,3 +1,4 @@
+Imports System.Reflection
 Imports Reporting
 
 ''' <summary>
@@ -89,6 +90,56 @@ Public Class CrossOverCoxTests
         ReportRun.AssertShows(report, 3.55491, 0.00001)
         ReportRun.AssertShows(report, 114.2116, 0.0001)
         ReportRun.AssertShows(report, 135.6401, 0.0001)
+    End Sub
+
+    ''' <summary>
+    ''' The Cox regression's deviance and term tables (162), which its panel does not reach (the
+    ''' run reads its label cells from slices of a hidden entry and stops there): the builder
+    ''' holds what its fit leaves (log-likelihoods 0 terms -20, all -14, without X1 -17, without X2
+    ''' -15; 6 deaths and 4 censored, so R-squared 1 - exp(2 / 10 * (-20 + 14)) = 0.698806) and
+    ''' writes the two tables. By hand: the model's chi-square 12 on 2 df, p exp(-6) = 0.002479;
+    ''' X1's 6 on 1 df, p 0.014306, and X2's 2, p 0.157299; without X1 R-squared
+    ''' 1 - exp(-0.6) = 0.451188, so X1 adds 0.247618, and without X2 1 - exp(-1) = 0.632121, so
+    ''' X2 adds 0.066685.
+    ''' </summary>
+    <Fact>
+    Public Sub CoxDevianceAndTermTables()
+        AppContext.ActiveDocument.MainForm.Show()
+        Dim builder As New CoxReportBuilder()
+        Dim field = Function(name As String) GetType(CoxReportBuilder).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance)
+        Dim analysis As Cox.RegressionProject
+        analysis.LogLike0 = -20
+        analysis.LogLike = -14
+        analysis.NumDeaths = 6
+        analysis.NumCensored = 4
+        analysis.RSquared = 1 - Math.Exp(2 / 10 * (-20 + 14))
+        analysis.MaxLabelLength = 20
+        analysis.MaxNameLength = 20
+        analysis.DataSet.NumTerms = 2
+        analysis.DataSet.Terms = New CategoryModels.MLTermType(2) {}
+        analysis.DataSet.Terms(1).NameCase = "X1" : analysis.DataSet.Terms(1).NumDF = 1 : analysis.DataSet.Terms(1).LogLike = -17
+        analysis.DataSet.Terms(2).NameCase = "X2" : analysis.DataSet.Terms(2).NumDF = 1 : analysis.DataSet.Terms(2).LogLike = -15
+        Dim model As Cox.CoxModelType
+        model.NumActiveXs = 2
+        field("_analysis").SetValue(builder, analysis)
+        field("_model").SetValue(builder, model)
+        field("_labels").SetValue(builder, Enumerable.Repeat(StringTable.GetString(180486), 14).ToArray())
+        field("_sections").SetValue(builder, New ReportTypes.SectionListType(1) {})
+        Dim document As ReportTypes.HeType
+        ReportPrinter.InitializeRuler(document.TitleRuler)
+        ReportPrinter.ResetDocument(document)
+        field("_document").SetValue(builder, document)
+        For Each name As String In {"InitializeRulers", "WriteReport", "WriteTermTable"}
+            GetType(CoxReportBuilder).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(builder, Nothing)
+        Next
+        ReportPrinter.RefreshPageDisplay(True)
+        Dim path As String = IO.Path.GetTempFileName()
+        ReportSettings.EditorHost.textControl1.Save(path, TXTextControl.StreamType.PlainText)
+        Dim report As String = IO.File.ReadAllText(path)
+        IO.File.Delete(path)
+        For Each value As Double In {12, 0.002479, 6, 0.014306, 0.157299, 0.698806, 0.451188, 0.247618, 0.632121, 0.066685}
+            ReportRun.AssertShows(report, value, 0.000001)
+        Next
     End Sub
 
 End Class
