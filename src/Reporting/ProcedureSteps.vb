@@ -127,6 +127,114 @@ Module ProcedureSteps
     End Function
 
     ''' <summary>
+    ''' A generated design: its runs (rows 1 to n of runs, one column a factor) written into the data
+    ''' sheet from column firstColumn on when one is named (each column headed by its factor's name
+    ''' and emptied below the last run), and listed in the report, eight factors a table. With
+    ''' blocks the last column is the block, written to the column blockColumn (where it is 0, not
+    ''' written). Where list is False the report does not list it.
+    ''' </summary>
+    Sub WriteDesign(ByVal names() As String, ByVal runs(,) As Object, ByVal firstColumn As Integer, ByRef he As ReportTypes.HeType, Optional ByVal blocks As Boolean = False, Optional ByVal blockColumn As Integer = 0, Optional ByVal list As Boolean = True)
+        Dim n As Integer = runs.GetUpperBound(0)
+        Dim factors As Integer = runs.GetUpperBound(1)
+        Dim last As Integer = Math.Max(n, CellWriter.GetCount())
+        For j As Integer = 1 To factors
+            Dim column As Integer = If(blocks AndAlso j = factors, blockColumn, If(firstColumn > 0, firstColumn + j - 1, 0))
+            If column > 0 Then
+                CellWriter.SetColumnName(column, True, False, names(j), True)
+                For row As Integer = 1 To last
+                    CellWriter.SetValue(If(row <= n, runs(row, j), Nothing), row, column)
+                Next
+            End If
+        Next
+        If Not list Then Exit Sub
+        For first As Integer = 1 To factors Step 8
+            Dim width As Integer = Math.Min(8, factors - first + 1)
+            Dim cells(width) As Object
+            cells(0) = "Run"
+            For j As Integer = 1 To width
+                cells(j) = names(first + j - 1)
+            Next
+            WriteHeading(cells, he)
+            For row As Integer = 1 To n
+                cells(0) = row
+                For j As Integer = 1 To width
+                    cells(j) = runs(row, first + j - 1)
+                Next
+                WriteCells(cells, he)
+            Next
+            ReportPrinter.WriteBlankLine(he)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The runs (rows 1 to n of runs, or first to last) put in a random order, the stream seeded
+    ''' from the clock.
+    ''' </summary>
+    Sub ShuffleRuns(ByRef runs(,) As Object, Optional ByVal first As Integer = 1, Optional ByVal last As Integer = 0)
+        If last = 0 Then last = runs.GetUpperBound(0)
+        Dim order() As Integer = RandomOrder(last - first + 1)
+        Dim copy As Object(,) = CType(runs.Clone(), Object(,))
+        For row As Integer = first To last
+            For j As Integer = 1 To runs.GetUpperBound(1)
+                runs(row, j) = copy(first + order(row - first), j)
+            Next
+        Next
+    End Sub
+
+    ''' <summary>The numbers 0 to n - 1 in a random order, the stream seeded from the clock.</summary>
+    Function RandomOrder(ByVal n As Integer) As Integer()
+        Dim seed As Integer
+        RandomSource.SeedFrom("", seed)
+        Dim order(n - 1) As Integer
+        For k As Integer = 0 To n - 1
+            order(k) = k
+        Next
+        For k As Integer = n - 1 To 1 Step -1
+            Dim other As Integer = CInt(Math.Floor(RandomSource.NextRandom() * (k + 1)))
+            Dim value As Integer = order(k)
+            order(k) = order(other)
+            order(other) = value
+        Next
+        Return order
+    End Function
+
+    ''' <summary>
+    ''' The two-level factors of a design whose fields (cells first to last) are filled: factor f's
+    ''' low and high values, levels(f, 1) and levels(f, 2), are the first two words of its field
+    ''' (-1 and 1 where it holds fewer). Returns the number of factors.
+    ''' </summary>
+    Function ReadTwoLevelFactors(ByVal cells() As ReportTypes.CellRecord, ByVal first As Integer, ByVal last As Integer, ByRef levels(,) As String) As Integer
+        ReDim levels(last - first + 1, 2)
+        Dim factors As Integer = 0
+        For cell As Integer = first To last
+            Dim words() As String = CStr(cells(cell).Values(0)).Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
+            If words.Length > 0 Then
+                factors += 1
+                levels(factors, 1) = If(words.Length > 1, words(0), "-1")
+                levels(factors, 2) = If(words.Length > 1, words(1), "1")
+            End If
+        Next
+        Return factors
+    End Function
+
+    ''' <summary>The name of a design's factor j: the letters A to Z, then X27, X28, ...</summary>
+    Function FactorLetter(ByVal j As Integer) As String
+        Return If(j <= 26, Chr(64 + j), "X" & j)
+    End Function
+
+    ''' <summary>
+    ''' Every combination of the levels 1 to sizes(f) of the factors 1 to count, as
+    ''' combos(factor, run) for the runs 1 to total, the last factor changing fastest
+    ''' (Algorithms.EnumerateCombinations).
+    ''' </summary>
+    Function FactorialRuns(ByVal count As Integer, ByVal sizes() As Integer, ByRef total As Integer) As Integer(,)
+        Dim combos(,) As Integer = Nothing
+        Dim current(count) As Integer
+        Algorithms.EnumerateCombinations(0, count, current, sizes, combos, total)
+        Return combos
+    End Function
+
+    ''' <summary>
     ''' A titled matrix, eight columns a block: its column names, then a row per row name.
     ''' </summary>
     Sub WriteMatrix(ByVal title As String, ByVal rowNames() As String, ByVal columnNames() As String, ByVal values(,) As Double, ByRef he As ReportTypes.HeType, ByRef rulers() As ReportTypes.RulerType)
