@@ -127,9 +127,10 @@ Public Class CrossOverCoxTests
         field("_sections").SetValue(builder, New ReportTypes.SectionListType(1) {})
         Dim document As ReportTypes.HeType
         ReportPrinter.InitializeRuler(document.TitleRuler)
+        ReportSettings.RulerCounter = 0
         ReportPrinter.ResetDocument(document)
         field("_document").SetValue(builder, document)
-        For Each name As String In {"InitializeRulers", "WriteReport", "WriteTermTable"}
+        For Each name As String In {"InitializeRulers", "SetTitles", "WriteReport", "WriteTermTable"}
             GetType(CoxReportBuilder).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(builder, Nothing)
         Next
         ReportPrinter.RefreshPageDisplay(True)
