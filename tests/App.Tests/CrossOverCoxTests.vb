@@ -105,6 +105,7 @@ Public Class CrossOverCoxTests
     <Fact>
     Public Sub CoxDevianceAndTermTables()
         AppContext.ActiveDocument.MainForm.Show()
+        ReportPrinter.ConfigureOutputForm(ReportSettings.EditorHost)
         Dim builder As New CoxReportBuilder()
         Dim field = Function(name As String) GetType(CoxReportBuilder).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance)
         Dim analysis As Cox.RegressionProject
