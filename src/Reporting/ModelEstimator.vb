@@ -390,7 +390,7 @@ Namespace Reporting
                     PoolBase.YFactor = CType(FoundVars(1).Clone(), Factors.FactorType)
                 Case 0
                 Case Else
-                    PoolBase.Msg = StringTable.GetString(1131802)
+                    PoolBase.ErrMsg = StringTable.GetString(1131802)
                     Exit Sub
             End Select
 
@@ -400,7 +400,7 @@ Namespace Reporting
                     PoolBase.SubjectVar = CType(FoundVars(1).Clone(), Factors.FactorType)
                 Case 0
                 Case Else
-                    PoolBase.Msg = StringTable.GetString(1131802)
+                    PoolBase.ErrMsg = StringTable.GetString(1131802)
                     Exit Sub
             End Select
 
@@ -410,7 +410,7 @@ Namespace Reporting
                     PoolBase.Level2Var = CType(FoundVars(1).Clone(), Factors.FactorType)
                 Case 0
                 Case Else
-                    PoolBase.Msg = StringTable.GetString(1144657)
+                    PoolBase.ErrMsg = StringTable.GetString(1144657)
                     Exit Sub
             End Select
 
@@ -475,10 +475,10 @@ Namespace Reporting
             Select Case NumSubj
                 Case 1
                 Case 0
-                    PoolBase.Msg = StringTable.GetString(1144983)
+                    PoolBase.ErrMsg = StringTable.GetString(1144983)
                     Exit Sub
                 Case Else
-                    PoolBase.Msg = StringTable.GetString(1145058)
+                    PoolBase.ErrMsg = StringTable.GetString(1145058)
                     Exit Sub
             End Select
 
@@ -522,7 +522,7 @@ Namespace Reporting
             PoolBase.MxM.Mdl.NumXVars = PoolBase.MxM.NumVars
 
             If (PoolBase.MxM.NumVars <= 0) Then
-                PoolBase.Msg = StringTable.GetString(1131891)
+                PoolBase.ErrMsg = StringTable.GetString(1131891)
                 Exit Sub
             End If
 
@@ -537,7 +537,7 @@ Namespace Reporting
                 PoolBase.MxM.Mdl.Vars(PoolBase.MxM.NumVars) = CType(PoolBase.MxM.YVars(1).Clone(), Factors.FactorType)
                 PoolBase.MxM.YPos = PoolBase.MxM.NumVars
             Else
-                PoolBase.Msg = StringTable.GetString(1132010)
+                PoolBase.ErrMsg = StringTable.GetString(1132010)
                 Exit Sub
             End If
 
@@ -563,7 +563,7 @@ Namespace Reporting
             For i = 1 To PoolBase.MxM.NumVars - 1   'Testing for duplicate variables
                 k = PoolBase.MxM.NumVars
                 If (PoolBase.MxM.Vt(k).VarNo = PoolBase.MxM.Vt(i).VarNo) Then
-                    PoolBase.Msg = StringTable.GetString(1132099) & PoolBase.MxM.Mdl.Vars(k).VarName & StringTable.GetString(1132144)
+                    PoolBase.ErrMsg = StringTable.GetString(1132099) & PoolBase.MxM.Mdl.Vars(k).VarName & StringTable.GetString(1132144)
                     Exit Sub
                 End If
             Next i
@@ -754,7 +754,7 @@ Namespace Reporting
 
             ' At least one repeated pattern must be selected.
             If (k = 0) Then
-                PoolBase.Msg = StringTable.GetString(1132290)
+                PoolBase.ErrMsg = StringTable.GetString(1132290)
                 Exit Sub
             End If
             PoolBase.NumRepeated = k
@@ -780,7 +780,7 @@ Namespace Reporting
                         End If
                     Next BetNo
                     If (Found = 0) Then
-                        PoolBase.Msg = StringTable.GetString(892678) & CStr(DimNo) & StringTable.GetString(1132389) & PoolBase.CovSpecs(CovNo).EType & StringTable.GetString(1132434)
+                        PoolBase.ErrMsg = StringTable.GetString(892678) & CStr(DimNo) & StringTable.GetString(1132389) & PoolBase.CovSpecs(CovNo).EType & StringTable.GetString(1132434)
                         Exit Sub
                     End If
                 Next DimNo
@@ -1056,7 +1056,7 @@ Namespace Reporting
                         ' The Tau column must have exactly Ni observations. Otherwise the message
                         ' is set and T and the Okay flags are left unchanged.
                         If (a <> PoolBase.Ni) Then
-                            PoolBase.Msg = StringTable.GetString(1145554)
+                            PoolBase.ErrMsg = StringTable.GetString(1145554)
                             Exit Sub
                         End If
                         ReDim PoolBase.Perm(k).T(PoolBase.Ni)
