@@ -7222,6 +7222,8 @@ Partial Public NotInheritable Class PanelFrm
         Me.SplitContainerA.Dock = System.Windows.Forms.DockStyle.Fill
         Me.SplitContainerA.Name = "SplitContainerA"
         Me.SplitContainerA.Orientation = System.Windows.Forms.Orientation.Horizontal
+        ' The tab bar keeps the height the load restores; the options host takes what the window adds.
+        Me.SplitContainerA.FixedPanel = System.Windows.Forms.FixedPanel.Panel1
         Me.SplitContainerA.Panel1.Controls.Add(Me.HeaderPanel)
         Me.SplitContainerA.Panel2.Controls.Add(Me.HostPanel)
         Me.RichTextBox_Notes.Dock = System.Windows.Forms.DockStyle.Fill
@@ -7379,6 +7381,8 @@ Partial Public NotInheritable Class PanelFrm
         Me.CurvedPanelBottom.Location = New System.Drawing.Point(4, 40)
         Me.CurvedPanelBottom.Size = New System.Drawing.Size(200, 28)
         Me.CurvedPanelBottom.Name = "CurvedPanelBottom"
+        ' The tabs' template: the first tab takes its place.
+        Me.CurvedPanelBottom.Visible = False
         '
         'CurvedPanelLeft
         '

@@ -16,7 +16,8 @@ Namespace RENLEVO1
 
     ''' <summary>
     ''' A panel with rounded corners (radius Curvature, corners chosen by CurveMode), filled from
-    ''' BackColor at the top to BackColor2 at the bottom, outlined in BorderColor when one is set.
+    ''' BackColor at the top to BackColor2 at the bottom, outlined in BorderColor when one is set or
+    ''' when BorderStyle asks for a border.
     ''' </summary>
     Public Class PanelCurvedNC
         Inherits Panel
@@ -25,6 +26,7 @@ Namespace RENLEVO1
         Private _curvature As Integer = 6
         Private _curveMode As CurveCorners = CurveCorners.All
         Private _borderColor As Color = Color.Empty
+        Private _borderStyle As BorderStyle = BorderStyle.None
 
         Public Sub New()
             ResizeRedraw = True
@@ -73,6 +75,20 @@ Namespace RENLEVO1
             End Set
         End Property
 
+        ''' <summary>
+        ''' Drawn along the rounded outline inside the panel, so the client area and the children stay
+        ''' where they are (a window frame would move them under a pointer hovering them).
+        ''' </summary>
+        Public Shadows Property BorderStyle As BorderStyle
+            Get
+                Return _borderStyle
+            End Get
+            Set(ByVal value As BorderStyle)
+                _borderStyle = value
+                Invalidate()
+            End Set
+        End Property
+
         Protected Overrides Sub OnPaintBackground(ByVal e As PaintEventArgs)
             ' Outside the rounded corners the parent shows through.
             If Parent IsNot Nothing Then
@@ -88,8 +104,8 @@ Namespace RENLEVO1
             Using path As GraphicsPath = OutlinePath(outline),
                   fill As New LinearGradientBrush(New Rectangle(0, 0, Width, Height), BackColor, bottomColor, LinearGradientMode.Vertical)
                 e.Graphics.FillPath(fill, path)
-                If Not _borderColor.IsEmpty Then
-                    Using borderPen As New Pen(_borderColor)
+                If Not _borderColor.IsEmpty OrElse _borderStyle <> BorderStyle.None Then
+                    Using borderPen As New Pen(If(_borderColor.IsEmpty, SystemColors.ControlDark, _borderColor))
                         e.Graphics.DrawPath(borderPen, path)
                     End Using
                 End If

@@ -109,6 +109,26 @@ Public Class NavigatorTests
         panel.Close()
     End Sub
 
+    ''' <summary>
+    ''' A tab stays under the pointer that hovers it (a button that moves away loses the click), the
+    ''' first tab lies above the tabs' template, and the tab bar keeps its height when the window
+    ''' grows (the height saved on closing grew with each session).
+    ''' </summary>
+    <Fact>
+    Public Sub TabsTakeThePointerAndTheTabBarKeepsItsHeight()
+        Dim panel As FENBEFEN.PanelFrm = OpenPanel(Navigator().P_056_CorrMat_1, 56)
+        Dim second As Button = panel.TabButton1(2)
+        Dim place As Point = second.PointToScreen(Point.Empty)
+        GetType(Control).GetMethod("OnMouseEnter", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(second, {EventArgs.Empty})
+        Assert.Equal(place, second.PointToScreen(Point.Empty))
+        Dim first As Control = panel.TabButtonPanel1(1)
+        Assert.Same(first, first.Parent.GetChildAtPoint(first.Location, GetChildAtPointSkip.Invisible))
+        Dim bar As Integer = panel.GetSplitContainerA().SplitterDistance
+        panel.Height += 100
+        Assert.Equal(bar, panel.GetSplitContainerA().SplitterDistance)
+        panel.Close()
+    End Sub
+
     ''' <summary>Correspondence analysis (45) has a scatter plot button, which opens the scatter plot window.</summary>
     <Fact>
     Public Sub GraphButtonOpensItsChartWindow()
