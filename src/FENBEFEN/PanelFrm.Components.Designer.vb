@@ -48,11 +48,8 @@ Partial Public NotInheritable Class PanelFrm
     Friend Shadows WithEvents HelpButton As RENLEVO1.ButtonOrange
     Friend WithEvents HelpMenu As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents HostPanel As RENLEVO1.PanelNC
-    Friend WithEvents LastMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MainPanel2 As RENLEVO1.PanelNC
     Friend WithEvents MenuEntry08 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents MenuEntry09 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents MenuEntry11 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuEntry14 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItemB As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItemC As System.Windows.Forms.ToolStripMenuItem
@@ -61,11 +58,9 @@ Partial Public NotInheritable Class PanelFrm
     Friend WithEvents MenuItemM As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItemN As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItemO As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents MenuItemOne As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItemP As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItemQ As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItemR As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents MenuItemTwo As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents NavButton As RENLEVO1.ButtonNC
     Friend WithEvents OpenButton As RENLEVO1.ButtonOrange
     Friend WithEvents OpenMenuItem As System.Windows.Forms.ToolStripMenuItem
@@ -89,12 +84,10 @@ Partial Public NotInheritable Class PanelFrm
     Friend WithEvents StatusLabel2 As RENLEVO1.LabelNC
     Friend WithEvents SubtitleLabel As RENLEVO1.LabelNC
     Friend WithEvents TitleLabel As RENLEVO1.LabelNC
-    Friend WithEvents ToolsMenu As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ViewMenu As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents WindowMenu As System.Windows.Forms.ToolStripMenuItem
 
     Friend Function GetAboutMenu() As System.Windows.Forms.ToolStripMenuItem
-        Return Menu_Run
+        Return Menu_Run_RunProc
     End Function
 
     Friend Function GetAboutMenuItem() As System.Windows.Forms.ToolStripMenuItem
@@ -270,7 +263,7 @@ Partial Public NotInheritable Class PanelFrm
     End Function
 
     Friend Function GetLastMenuItem() As System.Windows.Forms.ToolStripMenuItem
-        Return LastMenuItem
+        Return Menu_File_Options
     End Function
 
     Friend Function GetMainPanel2() As RENLEVO1.PanelNC
@@ -286,11 +279,11 @@ Partial Public NotInheritable Class PanelFrm
     End Function
 
     Friend Function GetMenuEntry09() As System.Windows.Forms.ToolStripMenuItem
-        Return MenuEntry09
+        Return Menu_File_Recent
     End Function
 
     Friend Function GetMenuEntry11() As System.Windows.Forms.ToolStripMenuItem
-        Return MenuEntry11
+        Return Menu_File_AutoSaveSettings
     End Function
 
     Friend Function GetMenuEntry14() As System.Windows.Forms.ToolStripMenuItem
@@ -326,7 +319,7 @@ Partial Public NotInheritable Class PanelFrm
     End Function
 
     Friend Function GetMenuItemOne() As System.Windows.Forms.ToolStripMenuItem
-        Return MenuItemOne
+        Return Menu_Run_Abort
     End Function
 
     Friend Function GetMenuItemP() As System.Windows.Forms.ToolStripMenuItem
@@ -342,7 +335,7 @@ Partial Public NotInheritable Class PanelFrm
     End Function
 
     Friend Function GetMenuItemTwo() As System.Windows.Forms.ToolStripMenuItem
-        Return MenuItemTwo
+        Return Menu_File_LoadExample
     End Function
 
     Friend Function GetNavButton() As RENLEVO1.ButtonNC
@@ -446,7 +439,7 @@ Partial Public NotInheritable Class PanelFrm
     End Function
 
     Friend Function GetToolsMenu() As System.Windows.Forms.ToolStripMenuItem
-        Return ToolsMenu
+        Return Menu_File_Close
     End Function
 
     Friend Function GetViewMenu() As System.Windows.Forms.ToolStripMenuItem
@@ -454,7 +447,7 @@ Partial Public NotInheritable Class PanelFrm
     End Function
 
     Friend Function GetWindowMenu() As System.Windows.Forms.ToolStripMenuItem
-        Return WindowMenu
+        Return Menu_Run
     End Function
 
     Friend Sub SetButtonA(ByVal value As RENLEVO1.ButtonNC)
@@ -1606,10 +1599,7 @@ Partial Public NotInheritable Class PanelFrm
         Me.EditMenu = New System.Windows.Forms.ToolStripMenuItem()
         Me.ExitMenu = New System.Windows.Forms.ToolStripMenuItem()
         Me.HelpMenu = New System.Windows.Forms.ToolStripMenuItem()
-        Me.LastMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuEntry08 = New System.Windows.Forms.ToolStripMenuItem()
-        Me.MenuEntry09 = New System.Windows.Forms.ToolStripMenuItem()
-        Me.MenuEntry11 = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuEntry14 = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuItemB = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuItemC = New System.Windows.Forms.ToolStripMenuItem()
@@ -1618,18 +1608,14 @@ Partial Public NotInheritable Class PanelFrm
         Me.MenuItemM = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuItemN = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuItemO = New System.Windows.Forms.ToolStripMenuItem()
-        Me.MenuItemOne = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuItemP = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuItemQ = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuItemR = New System.Windows.Forms.ToolStripMenuItem()
-        Me.MenuItemTwo = New System.Windows.Forms.ToolStripMenuItem()
         Me.OpenMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.SaveMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.SecondaryMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.SeparatorE = New System.Windows.Forms.ToolStripSeparator()
-        Me.ToolsMenu = New System.Windows.Forms.ToolStripMenuItem()
         Me.ViewMenu = New System.Windows.Forms.ToolStripMenuItem()
-        Me.WindowMenu = New System.Windows.Forms.ToolStripMenuItem()
         Me.RecentButton = New RENLEVO1.DropDownButtonOrange()
         Me.FavoritesButton = New RENLEVO1.DropDownButtonOrange()
         Me.CurrentButton = New RENLEVO1.DropDownButtonOrange()
@@ -1700,7 +1686,7 @@ Partial Public NotInheritable Class PanelFrm
         '
         'MenuStrip1
         '
-        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_File, Me.Menu_Run, Me.MenuItemOne, Me.Menu_Help, Me.Menu_Window, Me.Menu_UpdateNotes, Me.Menu_Tools, Me.Menu_Graphics, Me.Menu_Analysis, Me.menuFile, Me.menuRun, Me.menuOneWay2, Me.menuKapMeier5, Me.menuTTest2NI2, Me.menuClustHeapMap, Me.AboutMenuItem, Me.ClickMenuItem, Me.ClickMenuItemE, Me.EditMenu, Me.ExitMenu, Me.HelpMenu, Me.LastMenuItem, Me.MenuEntry08, Me.MenuEntry09, Me.MenuEntry11, Me.MenuEntry14, Me.MenuItemB, Me.MenuItemC, Me.MenuItemF, Me.MenuItemL, Me.MenuItemM, Me.MenuItemN, Me.MenuItemO, Me.MenuItemP, Me.MenuItemQ, Me.MenuItemR, Me.MenuItemTwo, Me.OpenMenuItem, Me.SaveMenuItem, Me.SecondaryMenuItem, Me.ToolsMenu, Me.ViewMenu, Me.WindowMenu})
+        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_File, Me.Menu_Run, Me.Menu_Help, Me.Menu_Window, Me.Menu_UpdateNotes, Me.Menu_Tools, Me.Menu_Graphics, Me.Menu_Analysis, Me.EditMenu, Me.ExitMenu, Me.MenuEntry08, Me.MenuEntry14})
         Me.MenuStrip1.Name = "MenuStrip1"
         '
         'Context_Edit_Spreadsheet
@@ -1710,6 +1696,7 @@ Partial Public NotInheritable Class PanelFrm
         '
         'Menu_File
         '
+        Me.Menu_File.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_File_New, Me.Menu_File_Open, Me.Menu_File_Close, Me.MenuSeparator1, Me.Menu_File_SaveTemplate, Me.MenuSeparator2, Me.Menu_File_Exit, Me.Menu_File_LoadExample, Me.Menu_File_Options, Me.ToolStripMenuItem6, Me.Menu_File_AutoSaveSettings, Me.Menu_File_Recent, Me.ToolStripMenuItem8})
         Me.Menu_File.Name = "Menu_File"
         Me.Menu_File.Text = "File"
         '
@@ -1748,6 +1735,7 @@ Partial Public NotInheritable Class PanelFrm
         '
         'Menu_Run
         '
+        Me.Menu_Run.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_Run_RunProc, Me.Menu_Run_Abort, Me.ToolStripMenuItem53, Me.Menu_Run_OutputSettings, Me.ToolStripMenuItem57, Me.Menu_Run_CreatePageBreaks})
         Me.Menu_Run.Name = "Menu_Run"
         Me.Menu_Run.Text = "Run"
         '
@@ -1776,7 +1764,6 @@ Partial Public NotInheritable Class PanelFrm
         '
         'Menu_File_LoadExample
         '
-        Me.Menu_File_LoadExample.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ViewToolStripMenuItem, Me.Menu_View_ToolBar, Me.Menu_View_ProcInfo})
         Me.Menu_File_LoadExample.Name = "Menu_File_LoadExample"
         Me.Menu_File_LoadExample.Text = "Load Example"
         '
@@ -6497,7 +6484,6 @@ Partial Public NotInheritable Class PanelFrm
         '
         'menuFile
         '
-        Me.menuFile.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_File_New, Me.Menu_File_Open, Me.Menu_File_Close, Me.MenuSeparator1, Me.Menu_File_SaveTemplate, Me.MenuSeparator2, Me.Menu_File_Exit, Me.Menu_File_LoadExample, Me.Menu_File_Options, Me.ToolStripMenuItem6, Me.Menu_File_AutoSaveSettings, Me.Menu_File_Recent, Me.ToolStripMenuItem8, Me.menuFileNew, Me.menuFileOpen, Me.menuFileClose, Me.menuFileSaveTemplate, Me.menuFileExit})
         Me.menuFile.Name = "menuFile"
         Me.menuFile.Text = "File"
         '
@@ -6528,7 +6514,6 @@ Partial Public NotInheritable Class PanelFrm
         '
         'menuRun
         '
-        Me.menuRun.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_Run_RunProc, Me.ToolStripMenuItem53, Me.ToolStripMenuItem57, Me.Menu_Run_Abort, Me.Menu_Run_OutputSettings, Me.Menu_Run_CreatePageBreaks, Me.menuRunProc, Me.separatorToolStripMenuItem53, Me.separatorToolStripMenuItem57})
         Me.menuRun.Name = "menuRun"
         Me.menuRun.Text = "Run"
         '
@@ -7060,32 +7045,17 @@ Partial Public NotInheritable Class PanelFrm
         'ExitMenu
         '
         Me.ExitMenu.Name = "ExitMenu"
-        Me.ExitMenu.Text = "Exit Menu"
+        Me.ExitMenu.Text = "Options"
         '
         'HelpMenu
         '
         Me.HelpMenu.Name = "HelpMenu"
         Me.HelpMenu.Text = "Help Menu"
         '
-        'LastMenuItem
-        '
-        Me.LastMenuItem.Name = "LastMenuItem"
-        Me.LastMenuItem.Text = "Last"
-        '
         'MenuEntry08
         '
         Me.MenuEntry08.Name = "MenuEntry08"
         Me.MenuEntry08.Text = "Entry08"
-        '
-        'MenuEntry09
-        '
-        Me.MenuEntry09.Name = "MenuEntry09"
-        Me.MenuEntry09.Text = "Entry09"
-        '
-        'MenuEntry11
-        '
-        Me.MenuEntry11.Name = "MenuEntry11"
-        Me.MenuEntry11.Text = "Entry11"
         '
         'MenuEntry14
         '
@@ -7127,11 +7097,6 @@ Partial Public NotInheritable Class PanelFrm
         Me.MenuItemO.Name = "MenuItemO"
         Me.MenuItemO.Text = "Menu Item O"
         '
-        'MenuItemOne
-        '
-        Me.MenuItemOne.Name = "MenuItemOne"
-        Me.MenuItemOne.Text = "Abort"
-        '
         'MenuItemP
         '
         Me.MenuItemP.Name = "MenuItemP"
@@ -7146,11 +7111,6 @@ Partial Public NotInheritable Class PanelFrm
         '
         Me.MenuItemR.Name = "MenuItemR"
         Me.MenuItemR.Text = "Menu Item R"
-        '
-        'MenuItemTwo
-        '
-        Me.MenuItemTwo.Name = "MenuItemTwo"
-        Me.MenuItemTwo.Text = "Menu Item Two"
         '
         'OpenMenuItem
         '
@@ -7171,20 +7131,10 @@ Partial Public NotInheritable Class PanelFrm
         '
         Me.SeparatorE.Name = "SeparatorE"
         '
-        'ToolsMenu
-        '
-        Me.ToolsMenu.Name = "ToolsMenu"
-        Me.ToolsMenu.Text = "Tools Menu"
-        '
         'ViewMenu
         '
         Me.ViewMenu.Name = "ViewMenu"
         Me.ViewMenu.Text = "View Menu"
-        '
-        'WindowMenu
-        '
-        Me.WindowMenu.Name = "WindowMenu"
-        Me.WindowMenu.Text = "Window Menu"
         '
         'MainSplitter
         '

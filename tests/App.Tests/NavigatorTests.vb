@@ -74,9 +74,8 @@ Public Class NavigatorTests
         For Each hidden As Integer In {2, 9, 10}
             panel.Textbox1(hidden).Text = ""
         Next
-        ' The green button lies free of the drop-downs, the Run item on the menu bar.
+        ' The green button lies free of the drop-downs.
         Assert.False(panel.GetGreenButton().Bounds.IntersectsWith(panel.RecentButton.Bounds))
-        Assert.Equal(ToolStripItemPlacement.Main, panel.GetAboutMenu().Placement)
         ModalShownBy(Sub() panel.GetGreenButton().PerformClick())
         ReportRun.AssertShows(ReportRun.ReportText(), 0.6, 0.0000001)
         AssertChoiceShows(nav.RecentButton, panel)
@@ -96,6 +95,21 @@ Public Class NavigatorTests
         Next
         other.Close()
         panel.Close()
+    End Sub
+
+    ''' <summary>
+    ''' The panel's menu bar holds each menu once: the Run menu, which a run leaves usable, holds Run
+    ''' and Abort (shown while a run goes on), and File holds Close, which closes the panel.
+    ''' </summary>
+    <Fact>
+    Public Sub MenuBarHoldsEachMenuOnce()
+        Dim panel As FENBEFEN.PanelFrm = OpenPanel(Navigator().P_056_CorrMat_1, 56)
+        Dim captions As List(Of String) = panel.MenuStrip1.Items.Cast(Of ToolStripItem)().Select(Function(i) i.Text).ToList()
+        Assert.Equal(captions.Distinct().Count(), captions.Count)
+        Assert.Same(panel.GetWindowMenu(), panel.GetAboutMenu().OwnerItem)
+        Assert.Same(panel.GetWindowMenu(), panel.GetMenuItemOne().OwnerItem)
+        panel.Menu_File.DropDownItems.Cast(Of ToolStripItem)().First(Function(i) i.Text = "Close").PerformClick()
+        Assert.True(panel.IsDisposed)
     End Sub
 
     <Fact>
