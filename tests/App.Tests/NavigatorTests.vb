@@ -74,9 +74,8 @@ Public Class NavigatorTests
         For Each hidden As Integer In {2, 9, 10}
             panel.Textbox1(hidden).Text = ""
         Next
-        ' The green button lies free of the drop-downs, the Run item on the menu bar.
+        ' The green button lies free of the drop-downs.
         Assert.False(panel.GetGreenButton().Bounds.IntersectsWith(panel.RecentButton.Bounds))
-        Assert.Equal(ToolStripItemPlacement.Main, panel.GetAboutMenu().Placement)
         ModalShownBy(Sub() panel.GetGreenButton().PerformClick())
         ReportRun.AssertShows(ReportRun.ReportText(), 0.6, 0.0000001)
         AssertChoiceShows(nav.RecentButton, panel)
@@ -98,6 +97,21 @@ Public Class NavigatorTests
         panel.Close()
     End Sub
 
+    ''' <summary>
+    ''' The panel's menu bar holds each menu once: the Run menu, which a run leaves usable, holds Run
+    ''' and Abort (shown while a run goes on), and File holds Close, which closes the panel.
+    ''' </summary>
+    <Fact>
+    Public Sub MenuBarHoldsEachMenuOnce()
+        Dim panel As FENBEFEN.PanelFrm = OpenPanel(Navigator().P_056_CorrMat_1, 56)
+        Dim captions As List(Of String) = panel.MenuStrip1.Items.Cast(Of ToolStripItem)().Select(Function(i) i.Text).ToList()
+        Assert.Equal(captions.Distinct().Count(), captions.Count)
+        Assert.Same(panel.GetWindowMenu(), panel.GetAboutMenu().OwnerItem)
+        Assert.Same(panel.GetWindowMenu(), panel.GetMenuItemOne().OwnerItem)
+        panel.Menu_File.DropDownItems.Cast(Of ToolStripItem)().First(Function(i) i.Text = "Close").PerformClick()
+        Assert.True(panel.IsDisposed)
+    End Sub
+
     <Fact>
     Public Sub PanelWindowAndHelpMenusAct()
         Dim nav As FENBEFEN.PassForm = Navigator()
@@ -106,6 +120,26 @@ Public Class NavigatorTests
         panel.Menu_Window_PASSHome.PerformClick()
         Assert.True(nav.Visible)
         Assert.Equal("AboutWindow", ModalShownBy(Sub() panel.Menu_Help_About.PerformClick()))
+        panel.Close()
+    End Sub
+
+    ''' <summary>
+    ''' A tab stays under the pointer that hovers it (a button that moves away loses the click), the
+    ''' first tab lies above the tabs' template, and the tab bar keeps its height when the window
+    ''' grows (the height saved on closing grew with each session).
+    ''' </summary>
+    <Fact>
+    Public Sub TabsTakeThePointerAndTheTabBarKeepsItsHeight()
+        Dim panel As FENBEFEN.PanelFrm = OpenPanel(Navigator().P_056_CorrMat_1, 56)
+        Dim second As Button = panel.TabButton1(2)
+        Dim place As Point = second.PointToScreen(Point.Empty)
+        GetType(Control).GetMethod("OnMouseEnter", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(second, {EventArgs.Empty})
+        Assert.Equal(place, second.PointToScreen(Point.Empty))
+        Dim first As Control = panel.TabButtonPanel1(1)
+        Assert.Same(first, first.Parent.GetChildAtPoint(first.Location, GetChildAtPointSkip.Invisible))
+        Dim bar As Integer = panel.GetSplitContainerA().SplitterDistance
+        panel.Height += 100
+        Assert.Equal(bar, panel.GetSplitContainerA().SplitterDistance)
         panel.Close()
     End Sub
 
