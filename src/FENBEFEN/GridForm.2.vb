@@ -233,9 +233,11 @@ Partial Public Class GridForm
         Next
     End Sub
 
-    ''' <summary>A name typed into the variable sheet heads its data sheet column, where the variable picker reads it.</summary>
+    ''' <summary>A name typed into the variable sheet heads its data sheet column, where the variable picker reads it, and the names that runs read.</summary>
     Private Sub OnVariableSheetCellChanged(ByVal sender As Object, ByVal e As SheetViewEventArgs) Handles VariableSheetView.CellChanged
-        If e.Row = 0 Then DataSheetView.SetColumnLabel(0, e.Column, VariableSheetView.GetText(0, e.Column))
+        If e.Row <> 0 Then Return
+        DataSheetView.SetColumnLabel(0, e.Column, VariableSheetView.GetText(0, e.Column))
+        Reporting.CellWriter.RefreshNames()
     End Sub
 
     Private Sub OnSaveClick(ByVal sender As Object, ByVal e As EventArgs) Handles Menu_File_Save.Click

@@ -10,7 +10,7 @@ Public Class MultivariateTests
 
     ''' <summary>Types the rows, opens the panel from item, lets setup set its fields, runs it and returns the report.</summary>
     Friend Shared Function RunFromNavigator(ByVal rows()() As String, ByVal item As Func(Of FENBEFEN.PassForm, ToolStripMenuItem), ByVal id As Integer, ByVal setup As Action(Of FENBEFEN.PanelFrm)) As String
-        ReportRun.TypeRows(rows)
+        If rows IsNot Nothing Then ReportRun.TypeRows(rows)
         MenuSetup.ShowPassForm()
         item(AppContext.ActiveDocument.PassWindow).PerformClick()
         Dim panel As FENBEFEN.PanelFrm = ReportSettings.PanelForms(id)

@@ -31,6 +31,32 @@ Public Class SpineTests
     End Sub
 
     ''' <summary>
+    ''' Names head the variables a run reads: those of a file read by File > Open's routine, of a
+    ''' second file opened after it, and a name typed into the variable sheet.
+    ''' </summary>
+    <Fact>
+    Public Sub CorrelationMatrixFindsTheNamesOfTheOpenedFileAndTypedNames()
+        Dim main = AppContext.ActiveDocument.MainForm
+        main.Show()
+        Dim path As String = IO.Path.GetTempFileName()
+        Dim run = Function(fields As String) MultivariateTests.RunWithFields(Nothing, Function(n) n.P_056_CorrMat_1, 56, 1, fields, 2, "", 9, "", 10, "")
+        ' r of (1, 2, 3, 4) and (2, 1, 4, 3) is 0.6; of (1, 2, 3, 4) and (1, 3, 2, 5) 0.8315218.
+        IO.File.WriteAllLines(path, {"Xa" & vbTab & "Yb", "1" & vbTab & "2", "2" & vbTab & "1", "3" & vbTab & "4", "4" & vbTab & "3"})
+        main.OpenDataFile(path)
+        Dim report = run("Xa Yb")
+        ReportRun.AssertShows(report, 0.6, 0.0000001)
+        Assert.Contains("Yb", report)
+        IO.File.WriteAllLines(path, {"Pa" & vbTab & "Qb", "1" & vbTab & "1", "2" & vbTab & "3", "3" & vbTab & "2", "4" & vbTab & "5"})
+        main.OpenDataFile(path)
+        IO.File.Delete(path)
+        report = run("1 2")
+        Assert.Contains("Qb", report)
+        Assert.DoesNotContain("Yb", report)
+        main.VariableSheet.SetValue(0, 1, "Zc")
+        ReportRun.AssertShows(run("Pa Zc"), 0.8315218, 0.0000001)
+    End Sub
+
+    ''' <summary>
     ''' The Weibull fit's panel (102) lays its first tab out again when it is shown: each field
     ''' where its type puts it, in the layout's order (the distribution below the variable).
     ''' </summary>
