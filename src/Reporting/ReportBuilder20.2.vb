@@ -141,6 +141,7 @@ Partial Friend NotInheritable Class ReportBuilder20
                     .NCols(1) = 1
                     .NCols(2) = 1
                     AssignStorageColumns(_storageMode, _chartStyles)
+                    _correlationMatrices.SaveResiduals = .NumSVC
                 End With
                 ' Counts are cleared on every pass so one variable's totals do not carry into the
                 ' next.

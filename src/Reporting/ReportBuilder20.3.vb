@@ -98,10 +98,10 @@ Namespace Reporting
             Else
                 _correlationMatrices.TransformLabel = StringTable.GetString(180486)
             End If
-            _correlationMatrices.GroupCount = _tableColumns
+            _correlationMatrices.GroupCount = _groupCounts(1)
             _correlationMatrices.PreviousValue = _previousValue
 
-            _correlationMatrices.Alpha = _data.Alpha
+            _correlationMatrices.Alpha = _correlationMatrices.Level
 
             ' The arrays get upper bound GroupCount and slot 0 stays unused, matching the 1-based
             ' loop below. With GroupCount 0 the loop never runs.
@@ -110,7 +110,7 @@ Namespace Reporting
             ReDim _correlationMatrices.GroupNames(_correlationMatrices.GroupCount)
 
             For LR = 1 To _correlationMatrices.GroupCount
-                _correlationMatrices.GroupNames(LR) = ColumnWriter.FormatFactor(_factorTypes(LR), _factorIndex, 0)
+                _correlationMatrices.GroupNames(LR) = _columnTitles(LR)
                 ' Both operands are Double division, so a zero group size gives Infinity, or NaN
                 ' when the sum is also 0, rather than an error. Example: sum 12.0 over 4 cases
                 ' gives a mean of 3.0.

@@ -56,6 +56,35 @@ Public Class BuilderJobTests
     End Sub
 
     ''' <summary>
+    ''' One-way analysis of variance (5) of the groups above, with one comparison method (cell 22) at
+    ''' alpha 0.01 and both stored columns from C3: the mean square error 9 / 7 on 7 df gives t = 3 /
+    ''' sqrt(9 / 7 * 2 / 3) = 3.240370 for groups 1 and 2, 1.5 / sqrt(9 / 7 * 7 / 12) = 1.732051 for
+    ''' 1 and 3 and 4.5 / sqrt(9 / 7 * 7 / 12) = 5.196152 for 2 and 3; only the last passes t(0.995,
+    ''' 7) = 3.499483 (at 0.05, 2.364624, groups 1 and 2 differ too), so the groups by mean list 3
+    ''' (4.5) against 2, 1 (6) against none, 2 (9) against 3. The first row's residual is 5 - 6 = -1,
+    ''' the last row's 6 - 4.5 = 1.5.
+    ''' </summary>
+    <Fact>
+    Public Sub OneWayAnovaComparisonsAndStoredColumns()
+        Dim rows()() As String = {({"5", "1"}), ({"7", "1"}), ({"6", "1"}), ({"8", "2"}), ({"9", "2"}), ({"10", "2"}), ({"4", "3"}), ({"3", "3"}), ({"5", "3"}), ({"6", "3"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_005_ANOVA1W_1, 5,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(2).Text = "2"
+                p.Textbox1(131).Text = "3"
+                p.Combobox1(27).Text = "0.01"
+                ' The other pages off, one comparison method and the two stored columns on.
+                For Each box In {12, 13, 14, 15, 16, 127, 22, 132, 133}
+                    p.Checkbox1(box).CheckState = If({22, 132, 133}.Contains(box), CheckState.Checked, CheckState.Unchecked)
+                Next
+            End Sub)
+        Dim flat = Text.RegularExpressions.Regex.Replace(report, "\['\d+'\]|\s+", " ")
+        Assert.Matches(" 3 +4 +4\.5000 +2 +1 +3 +6\.0000 +2 +3 +9\.0000 +3 ", flat)
+        Dim sheet = AppContext.ActiveDocument.Grid.DataSheet
+        Assert.Equal({"-1", "6", "1.5", "4.5"}, {sheet.GetText(0, 2), sheet.GetText(0, 3), sheet.GetText(9, 2), sheet.GetText(9, 3)})
+    End Sub
+
+    ''' <summary>
     ''' Two-level design analysis (27) of C1 on the factors C2 and C3 coded -1/1, responses 31 47 39
     ''' 75: mean 48, effects A 26, B 18, AB 10 (half the difference of the means at +1 and -1 is
     ''' the coefficient), sums of squares 4 (effect / 2)^2: 676, 324, 100, total 1100 (by hand).
