@@ -81,6 +81,29 @@ Public Class MultivariateTests
     End Sub
 
     ''' <summary>
+    ''' Correspondence analysis (45) of the 3 by 3 table (20 10 5 / 10 15 10 / 5 10 20), total
+    ''' inertia 10 / 49: the first row (mass 1 / 3, squared distance 2 / 7) has coordinates
+    ''' sqrt(27 / 98) and -sqrt(1 / 98), so its share of inertia is (2 / 21) / (10 / 49) = 0.466667,
+    ''' its squared correlations 27 / 28 = 0.964286 and 1 / 28 = 0.035714 (quality 1 in two
+    ''' dimensions) and its angle with the first axis acos(sqrt(27 / 28)) = 10.893395 degrees.
+    ''' </summary>
+    <Fact>
+    Public Sub CorrespondenceAnalysisPointQualities()
+        Dim rows()() As String = {({"20", "10", "5"}), ({"10", "15", "10"}), ({"5", "10", "20"})}
+        Dim report = RunFromNavigator(rows, Function(n) n.P_045_CorrespondenceAnalysis, 45,
+            Sub(p)
+                p.Textbox1(1).Text = "1 2 3"
+                p.Textbox1(2).Text = ""
+                p.Textbox1(3).Text = ""
+                p.Textbox1(4).Text = ""
+                p.Combobox1(6).Text = "2"
+            End Sub)
+        For Each value As Double In {0.466667, 0.964286, 0.035714, 10.893395}
+            ReportRun.AssertShows(report, value, 0.000001)
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Item analysis (49) of four items: Cronbach's alpha 0.929239, standardized 0.930263; without
     ''' item 1 alpha is 0.898515 and its correlation with the other items' total 0.863934.
     ''' </summary>
