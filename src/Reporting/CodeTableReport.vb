@@ -4,10 +4,10 @@ Namespace Reporting
 ''' Fractional factorial design (procedure 29): the two-level design of the factors of cell 1 in
 ''' the runs of cell 2 (2^m, a power of 2). The first m factors form the full factorial in
 ''' standard order (the first changing fastest); each further factor is the product of a word of
-''' them, chosen in turn to make the shortest words of the defining relation as long, then as few,
-''' as can be (the longest words tried first). The design goes to the data sheet from the column of
-''' cell 4, in random order where cell 3 is checked; its generators and defining relation are
-''' reported as the two-level analysis (procedure 27) finds them from the design.
+''' them, the words chosen together to make the shortest words of the defining relation as long,
+''' then as few, as can be (the longest words tried first). The design goes to the data sheet from
+''' the column of cell 4, in random order where cell 3 is checked; its generators and defining
+''' relation are reported as the two-level analysis (procedure 27) finds them from the design.
 ''' </summary>
 Friend NotInheritable Class CodeTableReport
 
@@ -28,33 +28,9 @@ Friend NotInheritable Class CodeTableReport
             MsgBox("The runs must be a power of 2 greater than the number of factors (at most 26) and no more than 2 to that number.")
             Exit Sub
         End If
-        Dim words(factors) As Integer
-        For j As Integer = m + 1 To factors
-            Dim bestLength As Integer = -1, bestCount As Integer = 0
-            For word As Integer = runs - 1 To 3 Step -1
-                If BitCount(word) < 2 OrElse Array.IndexOf(words, word) >= 0 Then Continue For
-                words(j) = word
-                Dim shortest As Integer = Integer.MaxValue, count As Integer = 0
-                For subset As Integer = 1 To CInt(2 ^ (j - m)) - 1
-                    Dim product As Integer = 0
-                    For k As Integer = 0 To j - m - 1
-                        If (subset >> k And 1) = 1 Then product = product Xor words(m + 1 + k) Xor (1 << (m + k))
-                    Next
-                    Dim length As Integer = BitCount(product)
-                    If length < shortest Then
-                        shortest = length
-                        count = 0
-                    End If
-                    If length = shortest Then count += 1
-                Next
-                If shortest > bestLength OrElse (shortest = bestLength AndAlso count < bestCount) Then
-                    bestLength = shortest
-                    bestCount = count
-                    words(0) = word
-                End If
-            Next
-            words(j) = words(0)
-        Next
+        Dim words(factors) As Integer, best(factors) As Integer
+        ChooseWords(m + 1, runs - 1, words, New List(Of Integer), Integer.MaxValue, 0, best, -1, 0, 100000)
+        words = best
         Dim signs(runs, factors) As Integer
         Dim names(factors) As String
         Dim design(runs, factors) As Object
@@ -79,6 +55,40 @@ Failed:
         Cursor.Current = Cursors.Default
         StringSplitter.ShowFatalError()
         ReportPrinter.RefreshPageDisplay(True)
+    End Sub
+
+    ''' <summary>
+    ''' Tries each word of two or more base factors (below the word of the factor before) for
+    ''' factor j and on to the last, keeping in best the words whose defining relation has the
+    ''' longest, then fewest, shortest words (the first found of equals); a choice whose relation so
+    ''' far has shorter or as many shortest words as the best found is not followed, and after the
+    ''' given number of choices (where many factors share few runs) the best found so far is kept.
+    ''' </summary>
+    Private Shared Sub ChooseWords(ByVal j As Integer, ByVal last As Integer, ByVal words() As Integer, ByVal relation As List(Of Integer), ByVal shortest As Integer, ByVal count As Integer, ByVal best() As Integer, ByRef bestLength As Integer, ByRef bestCount As Integer, ByRef choices As Integer)
+        If j = words.Length Then
+            words.CopyTo(best, 0)
+            bestLength = shortest
+            bestCount = count
+            Exit Sub
+        End If
+        For word As Integer = last To 3 Step -1
+            If BitCount(word) < 2 Then Continue For
+            choices -= 1
+            If choices < 0 AndAlso bestLength >= 0 Then Exit Sub
+            Dim generator As Integer = word Or 1 << (j - 1)
+            Dim added As List(Of Integer) = relation.Select(Function(w) w Xor generator).Concat({generator}).ToList()
+            Dim length As Integer = shortest, number As Integer = count
+            For Each w As Integer In added
+                If BitCount(w) < length Then
+                    length = BitCount(w)
+                    number = 0
+                End If
+                If BitCount(w) = length Then number += 1
+            Next
+            If length < bestLength OrElse (length = bestLength AndAlso number >= bestCount) Then Continue For
+            words(j) = word
+            ChooseWords(j + 1, word - 1, words, relation.Concat(added).ToList(), length, number, best, bestLength, bestCount, choices)
+        Next
     End Sub
 
     Private Shared Function BitCount(ByVal value As Integer) As Integer

@@ -24,6 +24,26 @@ Public Class DesignTests
     End Sub
 
     ''' <summary>
+    ''' Fractional factorial design (29) of six factors in sixteen runs: E = BCD and F = ACD give I =
+    ''' BCDE = ACDF = ABEF, of resolution IV (E = ABCD, the longest word, leaves F only words that
+    ''' make a word of three letters).
+    ''' </summary>
+    <Fact>
+    Public Sub FractionalFactorialOfResolutionFour()
+        Dim report = MultivariateTests.RunFromNavigator({}, Function(n) n.P_029_DOEFF, 29,
+            Sub(p)
+                p.Combobox1(1).Text = "6"
+                p.Combobox1(2).Text = "16"
+                p.Textbox1(4).Text = "1"
+            End Sub)
+        Assert.Equal("-1 -1 1 1 1 1 -1 -1 1 1 -1 -1 -1 -1 1 1", Column(5, 16))
+        Assert.Equal("-1 1 -1 1 1 -1 1 -1 1 -1 1 -1 -1 1 -1 1", Column(6, 16))
+        Assert.Contains("BCDE", report)
+        Assert.Contains("ACDF", report)
+        Assert.Contains("ABEF", report)
+    End Sub
+
+    ''' <summary>
     ''' Response surface design (30): the rotatable central composite design of two factors, the
     ''' 2^2 factorial, the axial runs at 4^(1/4) = 1.414214 and two center runs.
     ''' </summary>
