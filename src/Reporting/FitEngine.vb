@@ -81,14 +81,18 @@ Friend NotInheritable Class FitEngine
                 Dim groupSizes() As Integer = Enumerable.Range(0, groupCount).Select(Function(g) groups.Count(Function(x) x = g)).ToArray()
                 For j As Integer = 0 To count - 1
                     Dim item As Integer = j
-                    ProcedureSteps.WriteTitle(Labels(1), "Responses by score group", ProcedureSteps.VariableName(varNos(j)), HeData, Rulers)
-                    ProcedureSteps.WriteHeading(New Object() {"Response"}.Concat(Enumerable.Range(0, groupCount).Select(Function(g) CObj("Group " & (g + 1)))).Take(9).ToArray(), HeData)
-                    For Each response As Double In cases.Select(Function(c) c(item)).Distinct().OrderBy(Function(v) v)
-                        Dim value As Double = response
-                        ProcedureSteps.WriteCells(New Object() {value}.Concat(Enumerable.Range(0, groupCount).Select(Function(g) CObj(100.0# * Enumerable.Range(0, n).Count(Function(r) groups(r) = g AndAlso cases(r)(item) = value) / Math.Max(groupSizes(g), 1)))).Take(9).ToArray(), HeData)
-                    Next response
-                    ProcedureSteps.WriteCells(New Object() {"N"}.Concat(groupSizes.Cast(Of Object)).Take(9).ToArray(), HeData)
-                    ReportPrinter.WriteBlankLine(HeData)
+                    ' A row holds nine cells: the groups go eight to a table.
+                    For first As Integer = 0 To groupCount - 1 Step 8
+                        Dim shown() As Integer = Enumerable.Range(first, Math.Min(8, groupCount - first)).ToArray()
+                        ProcedureSteps.WriteTitle(Labels(1), "Responses by score group", ProcedureSteps.VariableName(varNos(j)), HeData, Rulers)
+                        ProcedureSteps.WriteHeading(New Object() {"Response"}.Concat(shown.Select(Function(g) CObj("Group " & (g + 1)))).ToArray(), HeData)
+                        For Each response As Double In cases.Select(Function(c) c(item)).Distinct().OrderBy(Function(v) v)
+                            Dim value As Double = response
+                            ProcedureSteps.WriteCells(New Object() {value}.Concat(shown.Select(Function(g) CObj(100.0# * Enumerable.Range(0, n).Count(Function(r) groups(r) = g AndAlso cases(r)(item) = value) / Math.Max(groupSizes(g), 1)))).ToArray(), HeData)
+                        Next response
+                        ProcedureSteps.WriteCells(New Object() {"N"}.Concat(shown.Select(Function(g) CObj(groupSizes(g)))).ToArray(), HeData)
+                        ReportPrinter.WriteBlankLine(HeData)
+                    Next first
                 Next j
             End If
             ReportPrinter.WriteSectionBreaks(HeData)
