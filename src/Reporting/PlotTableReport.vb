@@ -48,13 +48,15 @@ Friend NotInheritable Class PlotTableReport
     End Function
 
     ''' <summary>
-    ''' A table under a title block: the column headings (bold) and one line a row, the first cell
-    ''' of a row its name and the numbers after it in the general format.
+    ''' A table under a title block (which prints at a page's top only) and its own title: the column
+    ''' headings (bold) and one line a row, the first cell of a row its name and the numbers after it
+    ''' in the general format.
     ''' </summary>
     Sub WriteTable(ByVal title As String, ByVal subtitle As String, ByVal heads() As String, ByVal rows As List(Of Object()))
         ReportSettings.PageLayout.OutputWidth = rows.Count + 4
         ProcedureSteps.WriteTitle(title, subtitle, "", _document, _rulers)
         ReportPrinter.ApplyFormatting(_document, 1, 1)
+        ReportPrinter.WriteTitle2(Trim(title & " " & subtitle), 0, _document)
         WriteLine(heads.Cast(Of Object).ToArray())
         ReportPrinter.ApplyFormatting(_document, 0, 0)
         For Each row As Object() In rows

@@ -254,13 +254,13 @@ Public Class AnovaMultivariateTests
     ''' Item response analysis (50) of C1 (0 to 5 twice) and C2 (0 six times, then 6): twelve
     ''' scores 0 to 11, a score group each when no number of groups is given; the groups go eight to
     ''' a table, so groups 9 to 12 (scores 8 to 11, the rows where C2 is 6) have a table of their own,
-    ''' C2's answer 6 at 100% in each of them, one row each.
+    ''' C2's answer 6 at 100% in each of them, one row each; each table is titled with its item.
     ''' </summary>
     <Fact>
     Public Sub ItemResponseAnalysisShowsEveryScoreGroup()
         Dim rows = ReportRun.Rows({"0", "1", "2", "3", "4", "5", "0", "1", "2", "3", "4", "5"}, {"0", "0", "0", "0", "0", "0", "6", "6", "6", "6", "6", "6"})
         Dim report = MultivariateTests.RunWithFields(rows, Function(n) n.P_050_IRA1b, 50, 1, "1 2", 2, "", 3, "", 4, "", 19, "")
-        Assert.Contains(PlotJobTests.Line("Response", "Group 9", "Group 10", "Group 11", "Group 12"), report)
+        Assert.Contains("Responses by score group " & PlotJobTests.Name(2) & StringTable.GetString(327846) & PlotJobTests.Line("Response", "Group 9", "Group 10", "Group 11", "Group 12"), report)
         Assert.Contains(PlotJobTests.Line(6, 100, 100, 100, 100), report)
         Assert.Contains(PlotJobTests.Line("N", 1, 1, 1, 1) & StringTable.GetString(327846) & StringTable.GetString(327846), report)
     End Sub

@@ -123,6 +123,20 @@ Public Class PlotJobTests
         Assert.Contains(Line(25, 30, 1, 10), report)
     End Sub
 
+    ''' <summary>
+    ''' Histogram (78) of C1 and C2 by the groups of C3: each variable's table of each group is
+    ''' titled with the variable and the group, not only the first, which the page's title block
+    ''' heads.
+    ''' </summary>
+    <Fact>
+    Public Sub HistogramTablesCarryTheirTitles()
+        Dim rows()() As String = {({"11", "1", "1"}), ({"12", "2", "1"}), ({"13", "3", "2"}), ({"14", "4", "2"})}
+        Dim report = Run(78, "P_078_Histogram", rows, 1, "1 2", 2, "3")
+        For Each title In {Name(1) & " " & Name(3) & " = 2", Name(2) & " " & Name(3) & " = 1"}
+            Assert.Contains(title & StringTable.GetString(327846) & Line("From", "To", "Count", "Percent"), report)
+        Next
+    End Sub
+
     ''' <summary>Pie chart (89): slices of the counts of a (3 + 2), b (1) and c (4) of 10.</summary>
     <Fact>
     Public Sub PieChartSlicesAreTheCategoriesCounts()
