@@ -216,6 +216,12 @@ Partial Public NotInheritable Class ARIMA11
         End If
 
         Reporting.ProgressReporter.DoEvents2()
+        ' The storage columns of cells 74 to 77: the fitted values and forecasts, their lower and
+        ' upper limits, and the residuals.
+        Reporting.SeriesSteps.StoreColumn(DataRows(74).ParagraphValues(0), BaseLabel & "_Forecast", Forecasts, 1, TotalLength)
+        Reporting.SeriesSteps.StoreColumn(DataRows(75).ParagraphValues(0), BaseLabel & "_Lower", LowerBoundSeries, 1, TotalLength)
+        Reporting.SeriesSteps.StoreColumn(DataRows(76).ParagraphValues(0), BaseLabel & "_Upper", UpperBoundSeries, 1, TotalLength)
+        Reporting.SeriesSteps.StoreColumn(DataRows(77).ParagraphValues(0), BaseLabel & "_Residual", Residuals, 1, SampleSize)
         ' Slots are reserved only after every optional section has been written.
         Reporting.ReportPrinter.ReserveSectionSlots(TotalOrder, RulerWidth, SectionList, _labels)
         Panel.WriteProcSettingsReport(1, ReportWriterRange)

@@ -39,6 +39,9 @@ Public Class TimeSeriesTests
     ''' residuals leaves the sum of squares 10.720638 (AIC -10.471232), below MA(1) 10.928596
     ''' (-10.086989) and ARMA(1, 1) 10.431954 (-9.017173), so the ARIMA fit takes AR(1) about the
     ''' mean: phi 0.513509, the forecast of t = 21 12.540266 with limits 11.041062 and 14.039469.
+    ''' The storage columns C2 to C5 hold the fitted values and forecasts, their limits and the
+    ''' residuals: row 21 those three numbers, row 20's residual 13.0 - (12.055 + phi (12.6 -
+    ''' 12.055)) = 0.665138.
     ''' </summary>
     <Fact>
     Public Sub AutomaticArma()
@@ -51,7 +54,7 @@ Public Class TimeSeriesTests
                 p.Combobox1(18).Text = "5"
                 p.Combobox1(19).Text = "0.05"
                 For k As Integer = 74 To 77
-                    p.Textbox1(k).Text = ""
+                    p.Textbox1(k).Text = CStr(k - 72)
                 Next
             End Sub)
         ReportRun.AssertShows(report, 10.720638, 0.00001)
@@ -61,6 +64,10 @@ Public Class TimeSeriesTests
         ReportRun.AssertShows(report, 12.540266, 0.0001)
         ReportRun.AssertShows(report, 11.041062, 0.0001)
         ReportRun.AssertShows(report, 14.039469, 0.0001)
+        Dim sheet = AppContext.ActiveDocument.Grid.DataSheet
+        For Each cell As Double() In {({20, 1, 12.540266}), ({20, 2, 11.041062}), ({20, 3, 14.039469}), ({19, 4, 0.665138})}
+            Assert.Equal(cell(2), CDbl(sheet.GetText(CInt(cell(0)), CInt(cell(1)))), 0.0001)
+        Next
     End Sub
 
     ''' <summary>
