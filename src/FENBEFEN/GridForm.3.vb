@@ -221,7 +221,7 @@ Partial Public Class GridForm
         End Using
     End Sub
 
-    ''' <summary>Reads a delimited text file (comma separated for .csv) or an Excel workbook through the import dialog.</summary>
+    ''' <summary>Reads a delimited text file (comma separated for .csv) or a workbook (Excel, Lotus 1-2-3, Quattro Pro) through the import dialog.</summary>
     Private Sub OnImportClick(ByVal sender As Object, ByVal e As EventArgs) Handles Menu_File_Import.Click
         Using dialog As New OpenFileDialog With {.Filter = "Text files (*.csv;*.txt)|*.csv;*.txt|Excel workbooks (*.xls;*.xlsx)|*.xls;*.xlsx|All files (*.*)|*.*"}
             If dialog.ShowDialog(Me) <> DialogResult.OK Then Return
@@ -234,6 +234,8 @@ Partial Public Class GridForm
                 Case ".csv" : source.Type = DataTypes._FileList.ASCII_CSV
                 Case ".xls" : source.Type = DataTypes._FileList.Excel_XLS : source.HasSheets = True
                 Case ".xlsx" : source.Type = DataTypes._FileList.Excel_XLSX : source.HasSheets = True
+                Case ".wks", ".wk1", ".wk3", ".wk4", ".123" : source.Type = DataTypes._FileList.Lotus123 : source.HasSheets = True
+                Case ".wq1", ".wq2", ".wb1", ".wb2", ".wb3", ".qpw" : source.Type = DataTypes._FileList.Quattro : source.HasSheets = True
                 Case Else : source.Type = DataTypes._FileList.ASCII_Delimited
             End Select
             Using importer As New ImportForm(source)
