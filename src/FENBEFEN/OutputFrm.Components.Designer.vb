@@ -3401,7 +3401,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'Glm
         '
-        Me.Glm.Name = "Glm"
+        Me.Glm.Name = "P_002_Glm"
         Me.Glm.Text = "Glm"
         '
         'P_427_GLMFF
@@ -3429,7 +3429,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'Doe2Ld
         '
-        Me.Doe2Ld.Name = "Doe2Ld"
+        Me.Doe2Ld.Name = "P_027_Doe2Ld"
         Me.Doe2Ld.Text = "Doe2 Ld"
         '
         'P_262_NonDetects_1
@@ -3443,7 +3443,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'Auc
         '
-        Me.Auc.Name = "Auc"
+        Me.Auc.Name = "P_106_Auc"
         Me.Auc.Text = "Auc"
         '
         'Menu_Analysis_MASSAppraisal
@@ -5562,7 +5562,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'DoE2ldMenu
         '
-        Me.DoE2ldMenu.Name = "DoE2ldMenu"
+        Me.DoE2ldMenu.Name = "P_027_DoE2ldMenu"
         Me.DoE2ldMenu.Text = "Do E2ld Menu"
         '
         'Menu_Analysis_TwoWayTables
@@ -5879,7 +5879,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p307BlandAltman7
         '
-        Me.p307BlandAltman7.Name = "p307BlandAltman7"
+        Me.p307BlandAltman7.Name = "P_307_BlandAltman7"
         Me.p307BlandAltman7.Text = "Bland Altman7"
         '
         'menuGraphicsBoxPlots
@@ -5895,7 +5895,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p110BoxPlot2
         '
-        Me.p110BoxPlot2.Name = "p110BoxPlot2"
+        Me.p110BoxPlot2.Name = "P_110_BoxPlot2"
         Me.p110BoxPlot2.Text = "Box Plot2"
         '
         'toolStripMenuItem38
@@ -5904,12 +5904,12 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p116CombPlot1
         '
-        Me.p116CombPlot1.Name = "p116CombPlot1"
+        Me.p116CombPlot1.Name = "P_116_CombPlot1"
         Me.p116CombPlot1.Text = "Comb Plot1"
         '
         'p117CombPlot2_1
         '
-        Me.p117CombPlot2_1.Name = "p117CombPlot2_1"
+        Me.p117CombPlot2_1.Name = "P_117_CombPlot2_1"
         Me.p117CombPlot2_1.Text = "Comb Plot2 1"
         '
         'toolStripMenuItem40
@@ -5924,12 +5924,12 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p261Circular2
         '
-        Me.p261Circular2.Name = "p261Circular2"
+        Me.p261Circular2.Name = "P_261_Circular2"
         Me.p261Circular2.Text = "Circular2"
         '
         'p261Circular3
         '
-        Me.p261Circular3.Name = "p261Circular3"
+        Me.p261Circular3.Name = "P_261_Circular3"
         Me.p261Circular3.Text = "Circular3"
         '
         'toolStripMenuItem69
@@ -5958,12 +5958,12 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p092SurfacePlot1b
         '
-        Me.p092SurfacePlot1b.Name = "p092SurfacePlot1b"
+        Me.p092SurfacePlot1b.Name = "P_092_SurfacePlot1b"
         Me.p092SurfacePlot1b.Text = "Surface Plot1b"
         '
         'p028RSReg1b
         '
-        Me.p028RSReg1b.Name = "p028RSReg1b"
+        Me.p028RSReg1b.Name = "P_028_RSReg1b"
         Me.p028RSReg1b.Text = "RS Reg1b"
         '
         'menuGraphicsCurveFitting
@@ -5979,7 +5979,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p306MicMent2
         '
-        Me.p306MicMent2.Name = "p306MicMent2"
+        Me.p306MicMent2.Name = "P_306_MicMent2"
         Me.p306MicMent2.Text = "Mic Ment2"
         '
         'toolStripSeparator30
@@ -6026,7 +6026,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p050IRA1b
         '
-        Me.p050IRA1b.Name = "p050IRA1b"
+        Me.p050IRA1b.Name = "P_050_IRA1b"
         Me.p050IRA1b.Text = "IRA1b"
         '
         'Menu_Analysis_MetaAnal
@@ -6063,32 +6063,32 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p307BlandAlt1a
         '
-        Me.p307BlandAlt1a.Name = "p307BlandAlt1a"
+        Me.p307BlandAlt1a.Name = "P_307_BlandAlt1a"
         Me.p307BlandAlt1a.Text = "Bland Alt1a"
         '
         'p308DemReg1b
         '
-        Me.p308DemReg1b.Name = "p308DemReg1b"
+        Me.p308DemReg1b.Name = "P_308_DemReg1b"
         Me.p308DemReg1b.Text = "Dem Reg1b"
         '
         'p395PasBabReg1b
         '
-        Me.p395PasBabReg1b.Name = "p395PasBabReg1b"
+        Me.p395PasBabReg1b.Name = "P_395_PasBabReg1b"
         Me.p395PasBabReg1b.Text = "Pas Bab Reg1b"
         '
         'p121LinsCCC1b
         '
-        Me.p121LinsCCC1b.Name = "p121LinsCCC1b"
+        Me.p121LinsCCC1b.Name = "P_121_LinsCCC1b"
         Me.p121LinsCCC1b.Text = "Lins CCC1b"
         '
         'p311Grubbs1b
         '
-        Me.p311Grubbs1b.Name = "p311Grubbs1b"
+        Me.p311Grubbs1b.Name = "P_311_Grubbs1b"
         Me.p311Grubbs1b.Text = "Grubbs1b"
         '
         'p331NormTest1b
         '
-        Me.p331NormTest1b.Name = "p331NormTest1b"
+        Me.p331NormTest1b.Name = "P_331_NormTest1b"
         Me.p331NormTest1b.Text = "Norm Test1b"
         '
         'menuAnalysisMixedModels
@@ -6099,22 +6099,22 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p288MixModGen
         '
-        Me.p288MixModGen.Name = "p288MixModGen"
+        Me.p288MixModGen.Name = "P_288_MixModGen"
         Me.p288MixModGen.Text = "Mix Mod Gen"
         '
         'p201MixModNoRM
         '
-        Me.p201MixModNoRM.Name = "p201MixModNoRM"
+        Me.p201MixModNoRM.Name = "P_201_MixModNoRM"
         Me.p201MixModNoRM.Text = "Mix Mod No RM"
         '
         'p202MixModRM
         '
-        Me.p202MixModRM.Name = "p202MixModRM"
+        Me.p202MixModRM.Name = "P_202_MixModRM"
         Me.p202MixModRM.Text = "Mix Mod RM"
         '
         'p203MixModRC1
         '
-        Me.p203MixModRC1.Name = "p203MixModRC1"
+        Me.p203MixModRC1.Name = "P_203_MixModRC1"
         Me.p203MixModRC1.Text = "Mix Mod RC1"
         '
         'Menu_Analysis_Multivariate
@@ -6130,7 +6130,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'PcaMenuItem
         '
-        Me.PcaMenuItem.Name = "PcaMenuItem"
+        Me.PcaMenuItem.Name = "P_053_PcaMenuItem"
         Me.PcaMenuItem.Text = "Pca"
         '
         'P_044_CanCorr_1
@@ -6140,7 +6140,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'EstimatedCovarianceMenuItem
         '
-        Me.EstimatedCovarianceMenuItem.Name = "EstimatedCovarianceMenuItem"
+        Me.EstimatedCovarianceMenuItem.Name = "P_047_EstimatedCovarianceMenuItem"
         Me.EstimatedCovarianceMenuItem.Text = "Estimated Covariance"
         '
         'P_046_Discrim_1
@@ -6165,17 +6165,17 @@ Partial Public NotInheritable Class OutputFrm
         '
         'CorrespondenceMenuItem
         '
-        Me.CorrespondenceMenuItem.Name = "CorrespondenceMenuItem"
+        Me.CorrespondenceMenuItem.Name = "P_045_CorrespondenceMenuItem"
         Me.CorrespondenceMenuItem.Text = "Correspondence"
         '
         'p003LogLin1b
         '
-        Me.p003LogLin1b.Name = "p003LogLin1b"
+        Me.p003LogLin1b.Name = "P_003_LogLin1b"
         Me.p003LogLin1b.Text = "Log Lin1b"
         '
         'MdsMenuItem
         '
-        Me.MdsMenuItem.Name = "MdsMenuItem"
+        Me.MdsMenuItem.Name = "P_052_MdsMenuItem"
         Me.MdsMenuItem.Text = "Mds"
         '
         'menuAnalysisNonDetects
@@ -6186,12 +6186,12 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p262NDAnova1e
         '
-        Me.p262NDAnova1e.Name = "p262NDAnova1e"
+        Me.p262NDAnova1e.Name = "P_262_NDAnova1e"
         Me.p262NDAnova1e.Text = "ND Anova1e"
         '
         'p263NDReg1b
         '
-        Me.p263NDReg1b.Name = "p263NDReg1b"
+        Me.p263NDReg1b.Name = "P_263_NDReg1b"
         Me.p263NDReg1b.Text = "ND Reg1b"
         '
         'menuAnalysisNonparametrics
@@ -6207,22 +6207,22 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p005OneWay23
         '
-        Me.p005OneWay23.Name = "p005OneWay23"
+        Me.p005OneWay23.Name = "P_005_OneWay23"
         Me.p005OneWay23.Text = "One Way23"
         '
         'p147CumInc2
         '
-        Me.p147CumInc2.Name = "p147CumInc2"
+        Me.p147CumInc2.Name = "P_147_CumInc2"
         Me.p147CumInc2.Text = "Cum Inc2"
         '
         'p005OneWay2
         '
-        Me.p005OneWay2.Name = "p005OneWay2"
+        Me.p005OneWay2.Name = "P_005_OneWay2"
         Me.p005OneWay2.Text = "One Way2"
         '
         'p005OneWay4
         '
-        Me.p005OneWay4.Name = "p005OneWay4"
+        Me.p005OneWay4.Name = "P_005_OneWay4"
         Me.p005OneWay4.Text = "One Way4"
         '
         'P_001_ANOVA2
@@ -6232,7 +6232,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p150KapMeier5
         '
-        Me.p150KapMeier5.Name = "p150KapMeier5"
+        Me.p150KapMeier5.Name = "P_150_KapMeier5"
         Me.p150KapMeier5.Text = "Kap Meier5"
         '
         'menuAnalysisNonparametricsKTau
@@ -6243,12 +6243,12 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p374Corr1h
         '
-        Me.p374Corr1h.Name = "p374Corr1h"
+        Me.p374Corr1h.Name = "P_374_Corr1h"
         Me.p374Corr1h.Text = "Corr1h"
         '
         'p164CrossTabs1c
         '
-        Me.p164CrossTabs1c.Name = "p164CrossTabs1c"
+        Me.p164CrossTabs1c.Name = "P_164_CrossTabs1c"
         Me.p164CrossTabs1c.Text = "Cross Tabs1c"
         '
         'menuAnalysisNonparametricsKS
@@ -6259,17 +6259,17 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p012TTest23
         '
-        Me.p012TTest23.Name = "p012TTest23"
+        Me.p012TTest23.Name = "P_012_TTest23"
         Me.p012TTest23.Text = "T Test23"
         '
         'p116CombPlot2
         '
-        Me.p116CombPlot2.Name = "p116CombPlot2"
+        Me.p116CombPlot2.Name = "P_116_CombPlot2"
         Me.p116CombPlot2.Text = "Comb Plot2"
         '
         'p117CombPlot2_2
         '
-        Me.p117CombPlot2_2.Name = "p117CombPlot2_2"
+        Me.p117CombPlot2_2.Name = "P_117_CombPlot2_2"
         Me.p117CombPlot2_2.Text = "Comb Plot2 2"
         '
         'menuGraphicsDotPlots
@@ -6285,7 +6285,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p112DotPlot2
         '
-        Me.p112DotPlot2.Name = "p112DotPlot2"
+        Me.p112DotPlot2.Name = "P_112_DotPlot2"
         Me.p112DotPlot2.Text = "Dot Plot2"
         '
         'toolStripSeparator17
@@ -6294,12 +6294,12 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p116CombPlot3
         '
-        Me.p116CombPlot3.Name = "p116CombPlot3"
+        Me.p116CombPlot3.Name = "P_116_CombPlot3"
         Me.p116CombPlot3.Text = "Comb Plot3"
         '
         'p117CombPlot2_3
         '
-        Me.p117CombPlot2_3.Name = "p117CombPlot2_3"
+        Me.p117CombPlot2_3.Name = "P_117_CombPlot2_3"
         Me.p117CombPlot2_3.Text = "Comb Plot2 3"
         '
         'toolStripSeparator29
@@ -6319,7 +6319,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p111ErrorBarCharts2
         '
-        Me.p111ErrorBarCharts2.Name = "p111ErrorBarCharts2"
+        Me.p111ErrorBarCharts2.Name = "P_111_ErrorBarCharts2"
         Me.p111ErrorBarCharts2.Text = "Error Bar Charts2"
         '
         'toolStripSeparator28
@@ -6333,7 +6333,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p392ErrorBarCharts2Sum
         '
-        Me.p392ErrorBarCharts2Sum.Name = "p392ErrorBarCharts2Sum"
+        Me.p392ErrorBarCharts2Sum.Name = "P_392_ErrorBarCharts2Sum"
         Me.p392ErrorBarCharts2Sum.Text = "Error Bar Charts2 Sum"
         '
         'toolStripSeparator18
@@ -6342,12 +6342,12 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p387ScatPlotError2
         '
-        Me.p387ScatPlotError2.Name = "p387ScatPlotError2"
+        Me.p387ScatPlotError2.Name = "P_387_ScatPlotError2"
         Me.p387ScatPlotError2.Text = "Scat Plot Error2"
         '
         'p388ScatPlotErrorSummary2
         '
-        Me.p388ScatPlotErrorSummary2.Name = "p388ScatPlotErrorSummary2"
+        Me.p388ScatPlotErrorSummary2.Name = "P_388_ScatPlotErrorSummary2"
         Me.p388ScatPlotErrorSummary2.Text = "Scat Plot Error Summary2"
         '
         'toolStripSeparator68
@@ -6356,12 +6356,12 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p116CombPlot4
         '
-        Me.p116CombPlot4.Name = "p116CombPlot4"
+        Me.p116CombPlot4.Name = "P_116_CombPlot4"
         Me.p116CombPlot4.Text = "Comb Plot4"
         '
         'p117CombPlot2_4
         '
-        Me.p117CombPlot2_4.Name = "p117CombPlot2_4"
+        Me.p117CombPlot2_4.Name = "P_117_CombPlot2_4"
         Me.p117CombPlot2_4.Text = "Comb Plot2 4"
         '
         'toolStripSeparator21
@@ -6438,7 +6438,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p043TSARMA3
         '
-        Me.p043TSARMA3.Name = "p043TSARMA3"
+        Me.p043TSARMA3.Name = "P_043_TSARMA3"
         Me.p043TSARMA3.Text = "TSARMA3"
         '
         'menuGraphicsForecastingDecomp
@@ -6460,7 +6460,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p034ARIMA3
         '
-        Me.p034ARIMA3.Name = "p034ARIMA3"
+        Me.p034ARIMA3.Name = "P_034_ARIMA3"
         Me.p034ARIMA3.Text = "ARIMA3"
         '
         'P_036_AutoARMA_3
@@ -6490,7 +6490,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p333LagPlot2
         '
-        Me.p333LagPlot2.Name = "p333LagPlot2"
+        Me.p333LagPlot2.Name = "P_333_LagPlot2"
         Me.p333LagPlot2.Text = "Lag Plot2"
         '
         'menuGraphicsForecastingPartialAutocorr
@@ -6523,7 +6523,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p334RunsAnalysis3
         '
-        Me.p334RunsAnalysis3.Name = "p334RunsAnalysis3"
+        Me.p334RunsAnalysis3.Name = "P_334_RunsAnalysis3"
         Me.p334RunsAnalysis3.Text = "Runs Analysis3"
         '
         'menuGraphicsForecastingSerialCorrelation
@@ -6543,47 +6543,47 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p157MultReg1c
         '
-        Me.p157MultReg1c.Name = "p157MultReg1c"
+        Me.p157MultReg1c.Name = "P_157_MultReg1c"
         Me.p157MultReg1c.Text = "Mult Reg1c"
         '
         'p382BasMultReg1e
         '
-        Me.p382BasMultReg1e.Name = "p382BasMultReg1e"
+        Me.p382BasMultReg1e.Name = "P_382_BasMultReg1e"
         Me.p382BasMultReg1e.Text = "Bas Mult Reg1e"
         '
         'p286MultRegSC1e
         '
-        Me.p286MultRegSC1e.Name = "p286MultRegSC1e"
+        Me.p286MultRegSC1e.Name = "P_286_MultRegSC1e"
         Me.p286MultRegSC1e.Text = "Mult Reg SC1e"
         '
         'p158RobReg1c
         '
-        Me.p158RobReg1c.Name = "p158RobReg1c"
+        Me.p158RobReg1c.Name = "P_158_RobReg1c"
         Me.p158RobReg1c.Text = "Rob Reg1c"
         '
         'p024DescStat1b
         '
-        Me.p024DescStat1b.Name = "p024DescStat1b"
+        Me.p024DescStat1b.Name = "P_024_DescStat1b"
         Me.p024DescStat1b.Text = "Desc Stat1b"
         '
         'p331NormalityTests2
         '
-        Me.p331NormalityTests2.Name = "p331NormalityTests2"
+        Me.p331NormalityTests2.Name = "P_331_NormalityTests2"
         Me.p331NormalityTests2.Text = "Normality Tests2"
         '
         'p186TolInt1b2
         '
-        Me.p186TolInt1b2.Name = "p186TolInt1b2"
+        Me.p186TolInt1b2.Name = "P_186_TolInt1b2"
         Me.p186TolInt1b2.Text = "Tol Int1b2"
         '
         'p005ANOVA1W2
         '
-        Me.p005ANOVA1W2.Name = "p005ANOVA1W2"
+        Me.p005ANOVA1W2.Name = "P_005_ANOVA1W2"
         Me.p005ANOVA1W2.Text = "ANOVA1 W2"
         '
         'p150KapMeier5b
         '
-        Me.p150KapMeier5b.Name = "p150KapMeier5b"
+        Me.p150KapMeier5b.Name = "P_150_KapMeier5b"
         Me.p150KapMeier5b.Text = "Kap Meier5b"
         '
         'menuAnalysisNonparametricsMWU
@@ -6594,22 +6594,22 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p012TTest22
         '
-        Me.p012TTest22.Name = "p012TTest22"
+        Me.p012TTest22.Name = "P_012_TTest22"
         Me.p012TTest22.Text = "T Test22"
         '
         'p316TTest2NI2
         '
-        Me.p316TTest2NI2.Name = "p316TTest2NI2"
+        Me.p316TTest2NI2.Name = "P_316_TTest2NI2"
         Me.p316TTest2NI2.Text = "T Test2 NI2"
         '
         'p414TTest2NI2
         '
-        Me.p414TTest2NI2.Name = "p414TTest2NI2"
+        Me.p414TTest2NI2.Name = "P_414_TTest2NI2"
         Me.p414TTest2NI2.Text = "T Test2 NI2"
         '
         'p317TTestEQ2
         '
-        Me.p317TTestEQ2.Name = "p317TTestEQ2"
+        Me.p317TTestEQ2.Name = "P_317_TTestEQ2"
         Me.p317TTestEQ2.Text = "T Test EQ2"
         '
         'P_145_CrossOver_2
@@ -6619,17 +6619,17 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p415CrossOverNI2
         '
-        Me.p415CrossOverNI2.Name = "p415CrossOverNI2"
+        Me.p415CrossOverNI2.Name = "P_415_CrossOverNI2"
         Me.p415CrossOverNI2.Text = "Cross Over NI2"
         '
         'p416CrossOverSup2
         '
-        Me.p416CrossOverSup2.Name = "p416CrossOverSup2"
+        Me.p416CrossOverSup2.Name = "P_416_CrossOverSup2"
         Me.p416CrossOverSup2.Text = "Cross Over Sup2"
         '
         'p417CrossOverEq2
         '
-        Me.p417CrossOverEq2.Name = "p417CrossOverEq2"
+        Me.p417CrossOverEq2.Name = "P_417_CrossOverEq2"
         Me.p417CrossOverEq2.Text = "Cross Over Eq2"
         '
         'menuAnalysisNonparametricsMcNemar
@@ -6640,17 +6640,17 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p339McNemar2
         '
-        Me.p339McNemar2.Name = "p339McNemar2"
+        Me.p339McNemar2.Name = "P_339_McNemar2"
         Me.p339McNemar2.Text = "Mc Nemar2"
         '
         'p164CrossTabs1d
         '
-        Me.p164CrossTabs1d.Name = "p164CrossTabs1d"
+        Me.p164CrossTabs1d.Name = "P_164_CrossTabs1d"
         Me.p164CrossTabs1d.Text = "Cross Tabs1d"
         '
         'p305CochransQ3
         '
-        Me.p305CochransQ3.Name = "p305CochransQ3"
+        Me.p305CochransQ3.Name = "P_305_CochransQ3"
         Me.p305CochransQ3.Text = "Cochrans Q3"
         '
         'P_262_NonDetects_2
@@ -6666,47 +6666,47 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p051_1STTest123
         '
-        Me.p051_1STTest123.Name = "p051_1STTest123"
+        Me.p051_1STTest123.Name = "P_051_1STTest123"
         Me.p051_1STTest123.Text = "1 ST Test123"
         '
         'p021PrdTTest123
         '
-        Me.p021PrdTTest123.Name = "p021PrdTTest123"
+        Me.p021PrdTTest123.Name = "P_021_PrdTTest123"
         Me.p021PrdTTest123.Text = "Prd T Test123"
         '
         'p012_2STtest123
         '
-        Me.p012_2STtest123.Name = "p012_2STtest123"
+        Me.p012_2STtest123.Name = "P_012_2STtest123"
         Me.p012_2STtest123.Text = "2 S Ttest123"
         '
         'p153LinReg123
         '
-        Me.p153LinReg123.Name = "p153LinReg123"
+        Me.p153LinReg123.Name = "P_153_LinReg123"
         Me.p153LinReg123.Text = "Lin Reg123"
         '
         'p177CFGen12
         '
-        Me.p177CFGen12.Name = "p177CFGen12"
+        Me.p177CFGen12.Name = "P_177_CFGen12"
         Me.p177CFGen12.Text = "CF Gen12"
         '
         'p306MicMen122
         '
-        Me.p306MicMen122.Name = "p306MicMen122"
+        Me.p306MicMen122.Name = "P_306_MicMen122"
         Me.p306MicMen122.Text = "Mic Men122"
         '
         'p155Hotel1s123
         '
-        Me.p155Hotel1s123.Name = "p155Hotel1s123"
+        Me.p155Hotel1s123.Name = "P_155_Hotel1s123"
         Me.p155Hotel1s123.Text = "Hotel1s123"
         '
         'p154Hotel2123
         '
-        Me.p154Hotel2123.Name = "p154Hotel2123"
+        Me.p154Hotel2123.Name = "P_154_Hotel2123"
         Me.p154Hotel2123.Text = "Hotel2123"
         '
         'p150KapMir123
         '
-        Me.p150KapMir123.Name = "p150KapMir123"
+        Me.p150KapMir123.Name = "P_150_KapMir123"
         Me.p150KapMir123.Text = "Kap Mir123"
         '
         'menuAnalysisNonparametricsROC
@@ -6717,22 +6717,22 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p377ROCOne1d
         '
-        Me.p377ROCOne1d.Name = "p377ROCOne1d"
+        Me.p377ROCOne1d.Name = "P_377_ROCOne1d"
         Me.p377ROCOne1d.Text = "ROC One1d"
         '
         'p379TwoROCPaired2b
         '
-        Me.p379TwoROCPaired2b.Name = "p379TwoROCPaired2b"
+        Me.p379TwoROCPaired2b.Name = "P_379_TwoROCPaired2b"
         Me.p379TwoROCPaired2b.Text = "Two ROC Paired2b"
         '
         'p378TwoROCIndGrp2b
         '
-        Me.p378TwoROCIndGrp2b.Name = "p378TwoROCIndGrp2b"
+        Me.p378TwoROCIndGrp2b.Name = "P_378_TwoROCIndGrp2b"
         Me.p378TwoROCIndGrp2b.Text = "Two ROC Ind Grp2b"
         '
         'p334RunsAnalysis5
         '
-        Me.p334RunsAnalysis5.Name = "p334RunsAnalysis5"
+        Me.p334RunsAnalysis5.Name = "P_334_RunsAnalysis5"
         Me.p334RunsAnalysis5.Text = "Runs Analysis5"
         '
         'menuAnalysisNonparametricsSign
@@ -6743,12 +6743,12 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p051TTest23
         '
-        Me.p051TTest23.Name = "p051TTest23"
+        Me.p051TTest23.Name = "P_051_TTest23"
         Me.p051TTest23.Text = "T Test23"
         '
         'p021PairTest23
         '
-        Me.p021PairTest23.Name = "p021PairTest23"
+        Me.p021PairTest23.Name = "P_021_PairTest23"
         Me.p021PairTest23.Text = "Pair Test23"
         '
         'menuAnalysisNonparametricsSpearman
@@ -6759,17 +6759,17 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p374Corr1g
         '
-        Me.p374Corr1g.Name = "p374Corr1g"
+        Me.p374Corr1g.Name = "P_374_Corr1g"
         Me.p374Corr1g.Text = "Corr1g"
         '
         'p056CorrMat2
         '
-        Me.p056CorrMat2.Name = "p056CorrMat2"
+        Me.p056CorrMat2.Name = "P_056_CorrMat2"
         Me.p056CorrMat2.Text = "Corr Mat2"
         '
         'p153LinReg3
         '
-        Me.p153LinReg3.Name = "p153LinReg3"
+        Me.p153LinReg3.Name = "P_153_LinReg3"
         Me.p153LinReg3.Text = "Lin Reg3"
         '
         'toolStripMenuItem81
@@ -6778,17 +6778,17 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p326CUSUMChart1
         '
-        Me.p326CUSUMChart1.Name = "p326CUSUMChart1"
+        Me.p326CUSUMChart1.Name = "P_326_CUSUMChart1"
         Me.p326CUSUMChart1.Text = "CUSUM Chart1"
         '
         'p327MoveAveChart1
         '
-        Me.p327MoveAveChart1.Name = "p327MoveAveChart1"
+        Me.p327MoveAveChart1.Name = "P_327_MoveAveChart1"
         Me.p327MoveAveChart1.Text = "Move Ave Chart1"
         '
         'p328EWMAChart1
         '
-        Me.p328EWMAChart1.Name = "p328EWMAChart1"
+        Me.p328EWMAChart1.Name = "P_328_EWMAChart1"
         Me.p328EWMAChart1.Text = "EWMA Chart1"
         '
         'toolStripMenuItem82
@@ -6797,7 +6797,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p329IndMoveRangeChart1
         '
-        Me.p329IndMoveRangeChart1.Name = "p329IndMoveRangeChart1"
+        Me.p329IndMoveRangeChart1.Name = "P_329_IndMoveRangeChart1"
         Me.p329IndMoveRangeChart1.Text = "Ind Move Range Chart1"
         '
         'P_187_LevJenChart_2
@@ -6811,22 +6811,22 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p352PChart1
         '
-        Me.p352PChart1.Name = "p352PChart1"
+        Me.p352PChart1.Name = "P_352_PChart1"
         Me.p352PChart1.Text = "P Chart1"
         '
         'p353NPChart1
         '
-        Me.p353NPChart1.Name = "p353NPChart1"
+        Me.p353NPChart1.Name = "P_353_NPChart1"
         Me.p353NPChart1.Text = "NP Chart1"
         '
         'p354CChart1
         '
-        Me.p354CChart1.Name = "p354CChart1"
+        Me.p354CChart1.Name = "P_354_CChart1"
         Me.p354CChart1.Text = "C Chart1"
         '
         'p355UChart1
         '
-        Me.p355UChart1.Name = "p355UChart1"
+        Me.p355UChart1.Name = "P_355_UChart1"
         Me.p355UChart1.Text = "U Chart1"
         '
         'ToolStripMenuItem84Separator
@@ -6835,12 +6835,12 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p330Capability1
         '
-        Me.p330Capability1.Name = "p330Capability1"
+        Me.p330Capability1.Name = "P_330_Capability1"
         Me.p330Capability1.Text = "Capability1"
         '
         'p333LagPlot3
         '
-        Me.p333LagPlot3.Name = "p333LagPlot3"
+        Me.p333LagPlot3.Name = "P_333_LagPlot3"
         Me.p333LagPlot3.Text = "Lag Plot3"
         '
         'P_063_ParetoCharts_2
@@ -6850,7 +6850,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p334RunsAnalysis4
         '
-        Me.p334RunsAnalysis4.Name = "p334RunsAnalysis4"
+        Me.p334RunsAnalysis4.Name = "P_334_RunsAnalysis4"
         Me.p334RunsAnalysis4.Text = "Runs Analysis4"
         '
         'menuGraphicsROC
@@ -6861,7 +6861,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p377ROCOne1c
         '
-        Me.p377ROCOne1c.Name = "p377ROCOne1c"
+        Me.p377ROCOne1c.Name = "P_377_ROCOne1c"
         Me.p377ROCOne1c.Text = "ROC One1c"
         '
         'toolStripSeparator25
@@ -6870,12 +6870,12 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p379TwoROCPaired2
         '
-        Me.p379TwoROCPaired2.Name = "p379TwoROCPaired2"
+        Me.p379TwoROCPaired2.Name = "P_379_TwoROCPaired2"
         Me.p379TwoROCPaired2.Text = "Two ROC Paired2"
         '
         'p378TwoROCIndGrp2
         '
-        Me.p378TwoROCIndGrp2.Name = "p378TwoROCIndGrp2"
+        Me.p378TwoROCIndGrp2.Name = "P_378_TwoROCIndGrp2"
         Me.p378TwoROCIndGrp2.Text = "Two ROC Ind Grp2"
         '
         'toolStripSeparator130
@@ -6884,7 +6884,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p182ROCCurve2
         '
-        Me.p182ROCCurve2.Name = "p182ROCCurve2"
+        Me.p182ROCCurve2.Name = "P_182_ROCCurve2"
         Me.p182ROCCurve2.Text = "ROC Curve2"
         '
         'toolStripMenuItem48
@@ -6904,7 +6904,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p091ScatPlot3D1
         '
-        Me.p091ScatPlot3D1.Name = "p091ScatPlot3D1"
+        Me.p091ScatPlot3D1.Name = "P_091_ScatPlot3D1"
         Me.p091ScatPlot3D1.Text = "Scat Plot3 D1"
         '
         'toolStripMenuItem54
@@ -6913,12 +6913,12 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p387ScatPlotError1
         '
-        Me.p387ScatPlotError1.Name = "p387ScatPlotError1"
+        Me.p387ScatPlotError1.Name = "P_387_ScatPlotError1"
         Me.p387ScatPlotError1.Text = "Scat Plot Error1"
         '
         'p388ScatPlotErrorSummary1
         '
-        Me.p388ScatPlotErrorSummary1.Name = "p388ScatPlotErrorSummary1"
+        Me.p388ScatPlotErrorSummary1.Name = "P_388_ScatPlotErrorSummary1"
         Me.p388ScatPlotErrorSummary1.Text = "Scat Plot Error Summary1"
         '
         'toolStripMenuItem44
@@ -6927,12 +6927,12 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p107ScatPlotMat
         '
-        Me.p107ScatPlotMat.Name = "p107ScatPlotMat"
+        Me.p107ScatPlotMat.Name = "P_107_ScatPlotMat"
         Me.p107ScatPlotMat.Text = "Scat Plot Mat"
         '
         'p019ScatPlotMatCF3
         '
-        Me.p019ScatPlotMatCF3.Name = "p019ScatPlotMatCF3"
+        Me.p019ScatPlotMatCF3.Name = "P_019_ScatPlotMatCF3"
         Me.p019ScatPlotMatCF3.Text = "Scat Plot Mat CF3"
         '
         'toolStripSeparator67
@@ -6952,12 +6952,12 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p319StemLeaf0
         '
-        Me.p319StemLeaf0.Name = "p319StemLeaf0"
+        Me.p319StemLeaf0.Name = "P_319_StemLeaf0"
         Me.p319StemLeaf0.Text = "Stem Leaf0"
         '
         'p320StemLeafBB3
         '
-        Me.p320StemLeafBB3.Name = "p320StemLeafBB3"
+        Me.p320StemLeafBB3.Name = "P_320_StemLeafBB3"
         Me.p320StemLeafBB3.Text = "Stem Leaf BB3"
         '
         'menuGraphicsSurfacePlots
@@ -6968,7 +6968,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p092SurfacePlot2
         '
-        Me.p092SurfacePlot2.Name = "p092SurfacePlot2"
+        Me.p092SurfacePlot2.Name = "P_092_SurfacePlot2"
         Me.p092SurfacePlot2.Text = "Surface Plot2"
         '
         'toolStripMenuItem15
@@ -6977,12 +6977,12 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p075ContourPlot2
         '
-        Me.p075ContourPlot2.Name = "p075ContourPlot2"
+        Me.p075ContourPlot2.Name = "P_075_ContourPlot2"
         Me.p075ContourPlot2.Text = "Contour Plot2"
         '
         'p028RSReg1c
         '
-        Me.p028RSReg1c.Name = "p028RSReg1c"
+        Me.p028RSReg1c.Name = "P_028_RSReg1c"
         Me.p028RSReg1c.Text = "RS Reg1c"
         '
         'toolStripSeparator23
@@ -7038,7 +7038,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p083Probit1c
         '
-        Me.p083Probit1c.Name = "p083Probit1c"
+        Me.p083Probit1c.Name = "P_083_Probit1c"
         Me.p083Probit1c.Text = "Probit1c"
         '
         'menuAnalysisRegressionSubset
@@ -7059,7 +7059,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p159SubSel
         '
-        Me.p159SubSel.Name = "p159SubSel"
+        Me.p159SubSel.Name = "P_159_SubSel"
         Me.p159SubSel.Text = "Sub Sel"
         '
         'P_058_VarSel
@@ -7069,7 +7069,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p381CLR0
         '
-        Me.p381CLR0.Name = "p381CLR0"
+        Me.p381CLR0.Name = "P_381_CLR0"
         Me.p381CLR0.Text = "CLR0"
         '
         'P_162_CoxReg_3
@@ -7084,7 +7084,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p384GeoReg0
         '
-        Me.p384GeoReg0.Name = "p384GeoReg0"
+        Me.p384GeoReg0.Name = "P_384_GeoReg0"
         Me.p384GeoReg0.Text = "Geo Reg0"
         '
         'P_390_LogReg_2
@@ -7094,7 +7094,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p383NegBinReg0
         '
-        Me.p383NegBinReg0.Name = "p383NegBinReg0"
+        Me.p383NegBinReg0.Name = "P_383_NegBinReg0"
         Me.p383NegBinReg0.Text = "Neg Bin Reg0"
         '
         'P_160_PoiReg_2
@@ -7115,12 +7115,12 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p318HarmReg1
         '
-        Me.p318HarmReg1.Name = "p318HarmReg1"
+        Me.p318HarmReg1.Name = "P_318_HarmReg1"
         Me.p318HarmReg1.Text = "Harm Reg1"
         '
         'p385TSLS1b
         '
-        Me.p385TSLS1b.Name = "p385TSLS1b"
+        Me.p385TSLS1b.Name = "P_385_TSLS1b"
         Me.p385TSLS1b.Text = "TSLS1b"
         '
         'Menu_Analysis_Reliability
@@ -7156,17 +7156,17 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p421CoxRegNI4
         '
-        Me.p421CoxRegNI4.Name = "p421CoxRegNI4"
+        Me.p421CoxRegNI4.Name = "P_421_CoxRegNI4"
         Me.p421CoxRegNI4.Text = "Cox Reg NI4"
         '
         'p422CoxRegSup4
         '
-        Me.p422CoxRegSup4.Name = "p422CoxRegSup4"
+        Me.p422CoxRegSup4.Name = "P_422_CoxRegSup4"
         Me.p422CoxRegSup4.Text = "Cox Reg Sup4"
         '
         'p423CoxRegEq4
         '
-        Me.p423CoxRegEq4.Name = "p423CoxRegEq4"
+        Me.p423CoxRegEq4.Name = "P_423_CoxRegEq4"
         Me.p423CoxRegEq4.Text = "Cox Reg Eq4"
         '
         'P_101_BetaFit1b
@@ -7196,17 +7196,17 @@ Partial Public NotInheritable Class OutputFrm
         '
         'TolInt1b
         '
-        Me.TolInt1b.Name = "TolInt1b"
+        Me.TolInt1b.Name = "P_186_TolInt1b"
         Me.TolInt1b.Text = "Tol Int1b"
         '
         'p426ClustRates5
         '
-        Me.p426ClustRates5.Name = "p426ClustRates5"
+        Me.p426ClustRates5.Name = "P_426_ClustRates5"
         Me.p426ClustRates5.Text = "Clust Rates5"
         '
         'p139SurvParmConvTool1d
         '
-        Me.p139SurvParmConvTool1d.Name = "p139SurvParmConvTool1d"
+        Me.p139SurvParmConvTool1d.Name = "P_139_SurvParmConvTool1d"
         Me.p139SurvParmConvTool1d.Text = "Surv Parm Conv Tool1d"
         '
         'P_184_TimeCalc1b
@@ -7222,22 +7222,22 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p377ROCOne1a
         '
-        Me.p377ROCOne1a.Name = "p377ROCOne1a"
+        Me.p377ROCOne1a.Name = "P_377_ROCOne1a"
         Me.p377ROCOne1a.Text = "ROC One1a"
         '
         'p379TwoROCPaired
         '
-        Me.p379TwoROCPaired.Name = "p379TwoROCPaired"
+        Me.p379TwoROCPaired.Name = "P_379_TwoROCPaired"
         Me.p379TwoROCPaired.Text = "Two ROC Paired"
         '
         'p378TwoROCIndGrp
         '
-        Me.p378TwoROCIndGrp.Name = "p378TwoROCIndGrp"
+        Me.p378TwoROCIndGrp.Name = "P_378_TwoROCIndGrp"
         Me.p378TwoROCIndGrp.Text = "Two ROC Ind Grp"
         '
         'p182ROC1b
         '
-        Me.p182ROC1b.Name = "p182ROC1b"
+        Me.p182ROC1b.Name = "P_182_ROC1b"
         Me.p182ROC1b.Text = "ROC1b"
         '
         'menuAnalysisSurvey
@@ -7248,32 +7248,32 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p164ConTables1a
         '
-        Me.p164ConTables1a.Name = "p164ConTables1a"
+        Me.p164ConTables1a.Name = "P_164_ConTables1a"
         Me.p164ConTables1a.Text = "Con Tables1a"
         '
         'p166FreqTables1g
         '
-        Me.p166FreqTables1g.Name = "p166FreqTables1g"
+        Me.p166FreqTables1g.Name = "P_166_FreqTables1g"
         Me.p166FreqTables1g.Text = "Freq Tables1g"
         '
         'p305CochransQ1g
         '
-        Me.p305CochransQ1g.Name = "p305CochransQ1g"
+        Me.p305CochransQ1g.Name = "P_305_CochransQ1g"
         Me.p305CochransQ1g.Text = "Cochrans Q1g"
         '
         'p393SummaryTables1f
         '
-        Me.p393SummaryTables1f.Name = "p393SummaryTables1f"
+        Me.p393SummaryTables1f.Name = "P_393_SummaryTables1f"
         Me.p393SummaryTables1f.Text = "Summary Tables1f"
         '
         'p397SumLists123
         '
-        Me.p397SumLists123.Name = "p397SumLists123"
+        Me.p397SumLists123.Name = "P_397_SumLists123"
         Me.p397SumLists123.Text = "Sum Lists123"
         '
         'p424ClustMeans4
         '
-        Me.p424ClustMeans4.Name = "p424ClustMeans4"
+        Me.p424ClustMeans4.Name = "P_424_ClustMeans4"
         Me.p424ClustMeans4.Text = "Clust Means4"
         '
         'menuGraphicsTimeSeriesData
@@ -7299,7 +7299,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p043TSARMA3b
         '
-        Me.p043TSARMA3b.Name = "p043TSARMA3b"
+        Me.p043TSARMA3b.Name = "P_043_TSARMA3b"
         Me.p043TSARMA3b.Text = "TSARMA3b"
         '
         'menuGraphicsTimeSeriesDecomp
@@ -7321,7 +7321,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p034ARIMA3b
         '
-        Me.p034ARIMA3b.Name = "p034ARIMA3b"
+        Me.p034ARIMA3b.Name = "P_034_ARIMA3b"
         Me.p034ARIMA3b.Text = "ARIMA3b"
         '
         'P_036_AutoARMA_3b
@@ -7351,7 +7351,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p333LagPlot2b
         '
-        Me.p333LagPlot2b.Name = "p333LagPlot2b"
+        Me.p333LagPlot2b.Name = "P_333_LagPlot2b"
         Me.p333LagPlot2b.Text = "Lag Plot2b"
         '
         'menuGraphicsTimeSeriesPartialAutocorr
@@ -7384,7 +7384,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p334RunsAnalysis3b
         '
-        Me.p334RunsAnalysis3b.Name = "p334RunsAnalysis3b"
+        Me.p334RunsAnalysis3b.Name = "P_334_RunsAnalysis3b"
         Me.p334RunsAnalysis3b.Text = "Runs Analysis3b"
         '
         'menuGraphicsTimeSeriesSerialCorrelation
@@ -7404,27 +7404,27 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p157MultReg1c2
         '
-        Me.p157MultReg1c2.Name = "p157MultReg1c2"
+        Me.p157MultReg1c2.Name = "P_157_MultReg1c2"
         Me.p157MultReg1c2.Text = "Mult Reg1c2"
         '
         'p382BasMultReg1e2
         '
-        Me.p382BasMultReg1e2.Name = "p382BasMultReg1e2"
+        Me.p382BasMultReg1e2.Name = "P_382_BasMultReg1e2"
         Me.p382BasMultReg1e2.Text = "Bas Mult Reg1e2"
         '
         'p286MultRegSC1e2
         '
-        Me.p286MultRegSC1e2.Name = "p286MultRegSC1e2"
+        Me.p286MultRegSC1e2.Name = "P_286_MultRegSC1e2"
         Me.p286MultRegSC1e2.Text = "Mult Reg SC1e2"
         '
         'p158RobReg1c2
         '
-        Me.p158RobReg1c2.Name = "p158RobReg1c2"
+        Me.p158RobReg1c2.Name = "P_158_RobReg1c2"
         Me.p158RobReg1c2.Text = "Rob Reg1c2"
         '
         'p159SubSel2b
         '
-        Me.p159SubSel2b.Name = "p159SubSel2b"
+        Me.p159SubSel2b.Name = "P_159_SubSel2b"
         Me.p159SubSel2b.Text = "Sub Sel2b"
         '
         'menuGraphicsTimeSeriesSpectrum
@@ -7440,7 +7440,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p043TSARMA4b
         '
-        Me.p043TSARMA4b.Name = "p043TSARMA4b"
+        Me.p043TSARMA4b.Name = "P_043_TSARMA4b"
         Me.p043TSARMA4b.Text = "TSARMA4b"
         '
         'toolStripSeparator63
@@ -7455,12 +7455,12 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p091ScatPlot3D2
         '
-        Me.p091ScatPlot3D2.Name = "p091ScatPlot3D2"
+        Me.p091ScatPlot3D2.Name = "P_091_ScatPlot3D2"
         Me.p091ScatPlot3D2.Text = "Scat Plot3 D2"
         '
         'p092SurfacePlot1
         '
-        Me.p092SurfacePlot1.Name = "p092SurfacePlot1"
+        Me.p092SurfacePlot1.Name = "P_092_SurfacePlot1"
         Me.p092SurfacePlot1.Text = "Surface Plot1"
         '
         'toolStripSeparator43
@@ -7469,12 +7469,12 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p309BarChart3D2
         '
-        Me.p309BarChart3D2.Name = "p309BarChart3D2"
+        Me.p309BarChart3D2.Name = "P_309_BarChart3D2"
         Me.p309BarChart3D2.Text = "Bar Chart3 D2"
         '
         'p310BarChart2_3D2
         '
-        Me.p310BarChart2_3D2.Name = "p310BarChart2_3D2"
+        Me.p310BarChart2_3D2.Name = "P_310_BarChart2_3D2"
         Me.p310BarChart2_3D2.Text = "Bar Chart2 3 D2"
         '
         'toolStripSeparator42
@@ -7483,12 +7483,12 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p314LineChart3D2
         '
-        Me.p314LineChart3D2.Name = "p314LineChart3D2"
+        Me.p314LineChart3D2.Name = "P_314_LineChart3D2"
         Me.p314LineChart3D2.Text = "Line Chart3 D2"
         '
         'p315LineChart2_3D2
         '
-        Me.p315LineChart2_3D2.Name = "p315LineChart2_3D2"
+        Me.p315LineChart2_3D2.Name = "P_315_LineChart2_3D2"
         Me.p315LineChart2_3D2.Text = "Line Chart2 3 D2"
         '
         'toolStripSeparator57
@@ -7642,12 +7642,12 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p394FracPolyReg
         '
-        Me.p394FracPolyReg.Name = "p394FracPolyReg"
+        Me.p394FracPolyReg.Name = "P_394_FracPolyReg"
         Me.p394FracPolyReg.Text = "Frac Poly Reg"
         '
         'p306MicMent1
         '
-        Me.p306MicMent1.Name = "p306MicMent1"
+        Me.p306MicMent1.Name = "P_306_MicMent1"
         Me.p306MicMent1.Text = "Mic Ment1"
         '
         'P_017_CurveFitRPF
@@ -7729,7 +7729,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p397DSSL2
         '
-        Me.p397DSSL2.Name = "p397DSSL2"
+        Me.p397DSSL2.Name = "P_397_DSSL2"
         Me.p397DSSL2.Text = "DSSL2"
         '
         'toolStripSeparator14
@@ -7738,7 +7738,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p424ClustMeans3
         '
-        Me.p424ClustMeans3.Name = "p424ClustMeans3"
+        Me.p424ClustMeans3.Name = "P_424_ClustMeans3"
         Me.p424ClustMeans3.Text = "Clust Means3"
         '
         'toolStripSeparator158
@@ -7761,7 +7761,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p300BoxCox1
         '
-        Me.p300BoxCox1.Name = "p300BoxCox1"
+        Me.p300BoxCox1.Name = "P_300_BoxCox1"
         Me.p300BoxCox1.Text = "Box Cox1"
         '
         'P_023_DataScreening_1
@@ -7780,12 +7780,12 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p311OutlierTest
         '
-        Me.p311OutlierTest.Name = "p311OutlierTest"
+        Me.p311OutlierTest.Name = "P_311_OutlierTest"
         Me.p311OutlierTest.Text = "Outlier Test"
         '
         'p331NormalityTests
         '
-        Me.p331NormalityTests.Name = "p331NormalityTests"
+        Me.p331NormalityTests.Name = "P_331_NormalityTests"
         Me.p331NormalityTests.Text = "Normality Tests"
         '
         'toolStripSeparator64
@@ -7794,7 +7794,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'AucItem
         '
-        Me.AucItem.Name = "AucItem"
+        Me.AucItem.Name = "P_106_AucItem"
         Me.AucItem.Text = "Auc"
         '
         'P_261_Circular_1
@@ -7804,7 +7804,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'ToleranceIntervalItem
         '
-        Me.ToleranceIntervalItem.Name = "ToleranceIntervalItem"
+        Me.ToleranceIntervalItem.Name = "P_186_ToleranceIntervalItem"
         Me.ToleranceIntervalItem.Text = "Tolerance Interval"
         '
         'toolStripSeparator69
@@ -7890,7 +7890,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'Doe2Ld2
         '
-        Me.Doe2Ld2.Name = "Doe2Ld2"
+        Me.Doe2Ld2.Name = "P_027_Doe2Ld2"
         Me.Doe2Ld2.Text = "Doe2 Ld2"
         '
         'P_028_RSReg_1
@@ -7906,22 +7906,22 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p172BinDiagSingle1a
         '
-        Me.p172BinDiagSingle1a.Name = "p172BinDiagSingle1a"
+        Me.p172BinDiagSingle1a.Name = "P_172_BinDiagSingle1a"
         Me.p172BinDiagSingle1a.Text = "Bin Diag Single1a"
         '
         'p175BinDiagClus1a
         '
-        Me.p175BinDiagClus1a.Name = "p175BinDiagClus1a"
+        Me.p175BinDiagClus1a.Name = "P_175_BinDiagClus1a"
         Me.p175BinDiagClus1a.Text = "Bin Diag Clus1a"
         '
         'p173BinDiag2Sam1a
         '
-        Me.p173BinDiag2Sam1a.Name = "p173BinDiag2Sam1a"
+        Me.p173BinDiag2Sam1a.Name = "P_173_BinDiag2Sam1a"
         Me.p173BinDiag2Sam1a.Text = "Bin Diag2 Sam1a"
         '
         'p174BinDiagPair1a
         '
-        Me.p174BinDiagPair1a.Name = "p174BinDiagPair1a"
+        Me.p174BinDiagPair1a.Name = "P_174_BinDiagPair1a"
         Me.p174BinDiagPair1a.Text = "Bin Diag Pair1a"
         '
         'toolStripSeparator118
@@ -7930,7 +7930,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p377ROCOne1b
         '
-        Me.p377ROCOne1b.Name = "p377ROCOne1b"
+        Me.p377ROCOne1b.Name = "P_377_ROCOne1b"
         Me.p377ROCOne1b.Text = "ROC One1b"
         '
         'toolStripSeparator113
@@ -7939,12 +7939,12 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p379TwoROCPaired1b
         '
-        Me.p379TwoROCPaired1b.Name = "p379TwoROCPaired1b"
+        Me.p379TwoROCPaired1b.Name = "P_379_TwoROCPaired1b"
         Me.p379TwoROCPaired1b.Text = "Two ROC Paired1b"
         '
         'p378TwoROCIndGrp1b
         '
-        Me.p378TwoROCIndGrp1b.Name = "p378TwoROCIndGrp1b"
+        Me.p378TwoROCIndGrp1b.Name = "P_378_TwoROCIndGrp1b"
         Me.p378TwoROCIndGrp1b.Text = "Two ROC Ind Grp1b"
         '
         'toolStripSeparator114
@@ -7953,7 +7953,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p182ROC1c
         '
-        Me.p182ROC1c.Name = "p182ROC1c"
+        Me.p182ROC1c.Name = "P_182_ROC1c"
         Me.p182ROC1c.Text = "ROC1c"
         '
         'menuAnalysisDistFit
@@ -7964,17 +7964,17 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p101BetaFit1c
         '
-        Me.p101BetaFit1c.Name = "p101BetaFit1c"
+        Me.p101BetaFit1c.Name = "P_101_BetaFit1c"
         Me.p101BetaFit1c.Text = "Beta Fit1c"
         '
         'p102DistFit1f
         '
-        Me.p102DistFit1f.Name = "p102DistFit1f"
+        Me.p102DistFit1f.Name = "P_102_DistFit1f"
         Me.p102DistFit1f.Text = "Dist Fit1f"
         '
         'p100GammaFit1d
         '
-        Me.p100GammaFit1d.Name = "p100GammaFit1d"
+        Me.p100GammaFit1d.Name = "P_100_GammaFit1d"
         Me.p100GammaFit1d.Text = "Gamma Fit1d"
         '
         'toolStripSeparator101
@@ -7983,12 +7983,12 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p311GrubbsTest1a
         '
-        Me.p311GrubbsTest1a.Name = "p311GrubbsTest1a"
+        Me.p311GrubbsTest1a.Name = "P_311_GrubbsTest1a"
         Me.p311GrubbsTest1a.Text = "Grubbs Test1a"
         '
         'p331NormTest
         '
-        Me.p331NormTest.Name = "p331NormTest"
+        Me.p331NormTest.Name = "P_331_NormTest"
         Me.p331NormTest.Text = "Norm Test"
         '
         'toolStripSeparator115
@@ -8002,12 +8002,12 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p340PPNorm
         '
-        Me.p340PPNorm.Name = "p340PPNorm"
+        Me.p340PPNorm.Name = "P_340_PPNorm"
         Me.p340PPNorm.Text = "PP Norm"
         '
         'p341PPWei
         '
-        Me.p341PPWei.Name = "p341PPWei"
+        Me.p341PPWei.Name = "P_341_PPWei"
         Me.p341PPWei.Text = "PP Wei"
         '
         'toolStripSeparator46
@@ -8016,32 +8016,32 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p345PPCS
         '
-        Me.p345PPCS.Name = "p345PPCS"
+        Me.p345PPCS.Name = "P_345_PPCS"
         Me.p345PPCS.Text = "PPCS"
         '
         'p343PPEx
         '
-        Me.p343PPEx.Name = "p343PPEx"
+        Me.p343PPEx.Name = "P_343_PPEx"
         Me.p343PPEx.Text = "PP Ex"
         '
         'p344PPGam
         '
-        Me.p344PPGam.Name = "p344PPGam"
+        Me.p344PPGam.Name = "P_344_PPGam"
         Me.p344PPGam.Text = "PP Gam"
         '
         'p346PPHalfNorm
         '
-        Me.p346PPHalfNorm.Name = "p346PPHalfNorm"
+        Me.p346PPHalfNorm.Name = "P_346_PPHalfNorm"
         Me.p346PPHalfNorm.Text = "PP Half Norm"
         '
         'p347PPLN
         '
-        Me.p347PPLN.Name = "p347PPLN"
+        Me.p347PPLN.Name = "P_347_PPLN"
         Me.p347PPLN.Text = "PPLN"
         '
         'p342PPUni
         '
-        Me.p342PPUni.Name = "p342PPUni"
+        Me.p342PPUni.Name = "P_342_PPUni"
         Me.p342PPUni.Text = "PP Uni"
         '
         'toolStripSeparator116
@@ -8050,7 +8050,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p348PPComp
         '
-        Me.p348PPComp.Name = "p348PPComp"
+        Me.p348PPComp.Name = "P_348_PPComp"
         Me.p348PPComp.Text = "PP Comp"
         '
         'toolStripSeparator92
@@ -8127,7 +8127,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p318PReg
         '
-        Me.p318PReg.Name = "p318PReg"
+        Me.p318PReg.Name = "P_318_PReg"
         Me.p318PReg.Text = "P Reg"
         '
         'toolStripMenuItem65
@@ -8136,7 +8136,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p334RunsAnalysis1
         '
-        Me.p334RunsAnalysis1.Name = "p334RunsAnalysis1"
+        Me.p334RunsAnalysis1.Name = "P_334_RunsAnalysis1"
         Me.p334RunsAnalysis1.Text = "Runs Analysis1"
         '
         'menuAnalysisItemAnalysis
@@ -8147,7 +8147,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p049ItemAn1b
         '
-        Me.p049ItemAn1b.Name = "p049ItemAn1b"
+        Me.p049ItemAn1b.Name = "P_049_ItemAn1b"
         Me.p049ItemAn1b.Text = "Item An1b"
         '
         'Menu_Help_OutputHelp
@@ -8173,17 +8173,17 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p321XbarRChart2
         '
-        Me.p321XbarRChart2.Name = "p321XbarRChart2"
+        Me.p321XbarRChart2.Name = "P_321_XbarRChart2"
         Me.p321XbarRChart2.Text = "Xbar R Chart2"
         '
         'p322XbarSChart2
         '
-        Me.p322XbarSChart2.Name = "p322XbarSChart2"
+        Me.p322XbarSChart2.Name = "P_322_XbarSChart2"
         Me.p322XbarSChart2.Text = "Xbar S Chart2"
         '
         'p323XbarChart2
         '
-        Me.p323XbarChart2.Name = "p323XbarChart2"
+        Me.p323XbarChart2.Name = "P_323_XbarChart2"
         Me.p323XbarChart2.Text = "Xbar Chart2"
         '
         'toolStripSeparator58
@@ -8192,12 +8192,12 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p324RChart2
         '
-        Me.p324RChart2.Name = "p324RChart2"
+        Me.p324RChart2.Name = "P_324_RChart2"
         Me.p324RChart2.Text = "R Chart2"
         '
         'p325SChart2
         '
-        Me.p325SChart2.Name = "p325SChart2"
+        Me.p325SChart2.Name = "P_325_SChart2"
         Me.p325SChart2.Text = "S Chart2"
         '
         'toolStripSeparator59
@@ -8206,17 +8206,17 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p326CUSUMChart2
         '
-        Me.p326CUSUMChart2.Name = "p326CUSUMChart2"
+        Me.p326CUSUMChart2.Name = "P_326_CUSUMChart2"
         Me.p326CUSUMChart2.Text = "CUSUM Chart2"
         '
         'p328EWMAChart2
         '
-        Me.p328EWMAChart2.Name = "p328EWMAChart2"
+        Me.p328EWMAChart2.Name = "P_328_EWMAChart2"
         Me.p328EWMAChart2.Text = "EWMA Chart2"
         '
         'p327MoveAveChart2
         '
-        Me.p327MoveAveChart2.Name = "p327MoveAveChart2"
+        Me.p327MoveAveChart2.Name = "P_327_MoveAveChart2"
         Me.p327MoveAveChart2.Text = "Move Ave Chart2"
         '
         'toolStripSeparator60
@@ -8225,7 +8225,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p329IndMoveRangeChart2
         '
-        Me.p329IndMoveRangeChart2.Name = "p329IndMoveRangeChart2"
+        Me.p329IndMoveRangeChart2.Name = "P_329_IndMoveRangeChart2"
         Me.p329IndMoveRangeChart2.Text = "Ind Move Range Chart2"
         '
         'P_187_LevJenChart2
@@ -8239,22 +8239,22 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p352PChart2
         '
-        Me.p352PChart2.Name = "p352PChart2"
+        Me.p352PChart2.Name = "P_352_PChart2"
         Me.p352PChart2.Text = "P Chart2"
         '
         'p353NPChart2
         '
-        Me.p353NPChart2.Name = "p353NPChart2"
+        Me.p353NPChart2.Name = "P_353_NPChart2"
         Me.p353NPChart2.Text = "NP Chart2"
         '
         'p354CChart2
         '
-        Me.p354CChart2.Name = "p354CChart2"
+        Me.p354CChart2.Name = "P_354_CChart2"
         Me.p354CChart2.Text = "C Chart2"
         '
         'p355UChart2
         '
-        Me.p355UChart2.Name = "p355UChart2"
+        Me.p355UChart2.Name = "P_355_UChart2"
         Me.p355UChart2.Text = "U Chart2"
         '
         'toolStripSeparator62
@@ -8263,17 +8263,17 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p334RunsAnalysis2
         '
-        Me.p334RunsAnalysis2.Name = "p334RunsAnalysis2"
+        Me.p334RunsAnalysis2.Name = "P_334_RunsAnalysis2"
         Me.p334RunsAnalysis2.Text = "Runs Analysis2"
         '
         'p330Capability2
         '
-        Me.p330Capability2.Name = "p330Capability2"
+        Me.p330Capability2.Name = "P_330_Capability2"
         Me.p330Capability2.Text = "Capability2"
         '
         'p333LagPlot4
         '
-        Me.p333LagPlot4.Name = "p333LagPlot4"
+        Me.p333LagPlot4.Name = "P_333_LagPlot4"
         Me.p333LagPlot4.Text = "Lag Plot4"
         '
         'P_063_ParetoCharts2
@@ -8288,7 +8288,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'ToleranceIntervalMenuItem
         '
-        Me.ToleranceIntervalMenuItem.Name = "ToleranceIntervalMenuItem"
+        Me.ToleranceIntervalMenuItem.Name = "P_186_ToleranceIntervalMenuItem"
         Me.ToleranceIntervalMenuItem.Text = "Tolerance Interval"
         '
         'toolStripSeparator98
@@ -8297,12 +8297,12 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p375AccSamp1a
         '
-        Me.p375AccSamp1a.Name = "p375AccSamp1a"
+        Me.p375AccSamp1a.Name = "P_375_AccSamp1a"
         Me.p375AccSamp1a.Text = "Acc Samp1a"
         '
         'p376AccptSamOCC1a
         '
-        Me.p376AccptSamOCC1a.Name = "p376AccptSamOCC1a"
+        Me.p376AccptSamOCC1a.Name = "P_376_AccptSamOCC1a"
         Me.p376AccptSamOCC1a.Text = "Accpt Sam OCC1a"
         '
         'toolStripSeparator99
@@ -8317,12 +8317,12 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p399RefInt1a
         '
-        Me.p399RefInt1a.Name = "p399RefInt1a"
+        Me.p399RefInt1a.Name = "P_399_RefInt1a"
         Me.p399RefInt1a.Text = "Ref Int1a"
         '
         'p356RefIntOneX1a
         '
-        Me.p356RefIntOneX1a.Name = "p356RefIntOneX1a"
+        Me.p356RefIntOneX1a.Name = "P_356_RefIntOneX1a"
         Me.p356RefIntOneX1a.Text = "Ref Int One X1a"
         '
         'toolStripSeparator108
@@ -8331,7 +8331,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p396PassBabMedReg
         '
-        Me.p396PassBabMedReg.Name = "p396PassBabMedReg"
+        Me.p396PassBabMedReg.Name = "P_396_PassBabMedReg"
         Me.p396PassBabMedReg.Text = "Pass Bab Med Reg"
         '
         'toolStripSeparator104
@@ -8340,7 +8340,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p186TolInt1d
         '
-        Me.p186TolInt1d.Name = "p186TolInt1d"
+        Me.p186TolInt1d.Name = "P_186_TolInt1d"
         Me.p186TolInt1d.Text = "Tol Int1d"
         '
         'Menu_Analysis_Regression
@@ -8362,12 +8362,12 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p302BoxCoxLReg1
         '
-        Me.p302BoxCoxLReg1.Name = "p302BoxCoxLReg1"
+        Me.p302BoxCoxLReg1.Name = "P_302_BoxCoxLReg1"
         Me.p302BoxCoxLReg1.Text = "Box Cox L Reg1"
         '
         'p396PasBabReg21
         '
-        Me.p396PasBabReg21.Name = "p396PasBabReg21"
+        Me.p396PasBabReg21.Name = "P_396_PasBabReg21"
         Me.p396PasBabReg21.Text = "Pas Bab Reg21"
         '
         'Menu_Analysis_Regression_Multiple
@@ -8383,7 +8383,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p382BasMultReg1
         '
-        Me.p382BasMultReg1.Name = "p382BasMultReg1"
+        Me.p382BasMultReg1.Name = "P_382_BasMultReg1"
         Me.p382BasMultReg1.Text = "Bas Mult Reg1"
         '
         'toolStripSeparator75
@@ -8407,12 +8407,12 @@ Partial Public NotInheritable Class OutputFrm
         '
         'RidgeRegressionMenuItem
         '
-        Me.RidgeRegressionMenuItem.Name = "RidgeRegressionMenuItem"
+        Me.RidgeRegressionMenuItem.Name = "P_097_RidgeRegressionMenuItem"
         Me.RidgeRegressionMenuItem.Text = "Ridge Regression"
         '
         'p158RobReg1
         '
-        Me.p158RobReg1.Name = "p158RobReg1"
+        Me.p158RobReg1.Name = "P_158_RobReg1"
         Me.p158RobReg1.Text = "Rob Reg1"
         '
         'toolStripSeparator76
@@ -8421,12 +8421,12 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p373MultRegApp1
         '
-        Me.p373MultRegApp1.Name = "p373MultRegApp1"
+        Me.p373MultRegApp1.Name = "P_373_MultRegApp1"
         Me.p373MultRegApp1.Text = "Mult Reg App1"
         '
         'p286MultRegSC1c
         '
-        Me.p286MultRegSC1c.Name = "p286MultRegSC1c"
+        Me.p286MultRegSC1c.Name = "P_286_MultRegSC1c"
         Me.p286MultRegSC1c.Text = "Mult Reg SC1c"
         '
         'toolStripSeparator154
@@ -8435,7 +8435,7 @@ Partial Public NotInheritable Class OutputFrm
         '
         'p430ANCOVA2G2
         '
-        Me.p430ANCOVA2G2.Name = "p430ANCOVA2G2"
+        Me.p430ANCOVA2G2.Name = "P_430_ANCOVA2G2"
         Me.p430ANCOVA2G2.Text = "ANCOVA2 G2"
         '
         'Menu_Help_PurchaseInfo

@@ -4000,7 +4000,7 @@ Partial Public NotInheritable Class PanelFrm
         '
         'AucItem
         '
-        Me.AucItem.Name = "AucItem"
+        Me.AucItem.Name = "P_106_AucItem"
         Me.AucItem.Text = "Auc"
         '
         'P_261_Circular_1
@@ -4010,7 +4010,7 @@ Partial Public NotInheritable Class PanelFrm
         '
         'ToleranceIntervalItem
         '
-        Me.ToleranceIntervalItem.Name = "ToleranceIntervalItem"
+        Me.ToleranceIntervalItem.Name = "P_186_ToleranceIntervalItem"
         Me.ToleranceIntervalItem.Text = "Tolerance Interval"
         '
         'ToolStripSeparator69
@@ -4096,7 +4096,7 @@ Partial Public NotInheritable Class PanelFrm
         '
         'DoeTwoLevelDesignItem
         '
-        Me.DoeTwoLevelDesignItem.Name = "DoeTwoLevelDesignItem"
+        Me.DoeTwoLevelDesignItem.Name = "P_027_DoeTwoLevelDesignItem"
         Me.DoeTwoLevelDesignItem.Text = "Doe Two Level Design"
         '
         'P_028_RSReg_1
@@ -5858,7 +5858,7 @@ Partial Public NotInheritable Class PanelFrm
         '
         'TolIntAltItem
         '
-        Me.TolIntAltItem.Name = "TolIntAltItem"
+        Me.TolIntAltItem.Name = "P_186_TolIntAltItem"
         Me.TolIntAltItem.Text = "Tol Int Alt"
         '
         'ToolStripSeparator128
@@ -6101,7 +6101,7 @@ Partial Public NotInheritable Class PanelFrm
         '
         'ToleranceIntervalMenuItem3
         '
-        Me.ToleranceIntervalMenuItem3.Name = "ToleranceIntervalMenuItem3"
+        Me.ToleranceIntervalMenuItem3.Name = "P_186_ToleranceIntervalMenuItem3"
         Me.ToleranceIntervalMenuItem3.Text = "Tolerance Interval3"
         '
         'ToolStripSeparator129
@@ -6566,17 +6566,17 @@ Partial Public NotInheritable Class PanelFrm
         '
         'CorrespondenceAnalysisItem
         '
-        Me.CorrespondenceAnalysisItem.Name = "CorrespondenceAnalysisItem"
+        Me.CorrespondenceAnalysisItem.Name = "P_045_CorrespondenceAnalysisItem"
         Me.CorrespondenceAnalysisItem.Text = "Correspondence Analysis"
         '
         'menuLogLin1b
         '
-        Me.menuLogLin1b.Name = "menuLogLin1b"
+        Me.menuLogLin1b.Name = "P_003_menuLogLin1b"
         Me.menuLogLin1b.Text = "Log Lin1b"
         '
         'MultidimensionalScalingItem
         '
-        Me.MultidimensionalScalingItem.Name = "MultidimensionalScalingItem"
+        Me.MultidimensionalScalingItem.Name = "P_052_MultidimensionalScalingItem"
         Me.MultidimensionalScalingItem.Text = "Multidimensional Scaling"
         '
         'separatorToolStripMenuItem21b
@@ -6591,12 +6591,12 @@ Partial Public NotInheritable Class PanelFrm
         '
         'menuNDAnova1e
         '
-        Me.menuNDAnova1e.Name = "menuNDAnova1e"
+        Me.menuNDAnova1e.Name = "P_262_menuNDAnova1e"
         Me.menuNDAnova1e.Text = "ND Anova1e"
         '
         'menuNDReg1b
         '
-        Me.menuNDReg1b.Name = "menuNDReg1b"
+        Me.menuNDReg1b.Name = "P_263_menuNDReg1b"
         Me.menuNDReg1b.Text = "ND Reg1b"
         '
         'menuAnalysisNonparametrics
@@ -6837,7 +6837,7 @@ Partial Public NotInheritable Class PanelFrm
         '
         'menuBlandAltman82
         '
-        Me.menuBlandAltman82.Name = "menuBlandAltman82"
+        Me.menuBlandAltman82.Name = "P_307_menuBlandAltman82"
         Me.menuBlandAltman82.Text = "Bland Altman82"
         '
         'separatorToolStripMenuItem20
@@ -6846,7 +6846,7 @@ Partial Public NotInheritable Class PanelFrm
         '
         'Doe2ldItem
         '
-        Me.Doe2ldItem.Name = "Doe2ldItem"
+        Me.Doe2ldItem.Name = "P_027_Doe2ldItem"
         Me.Doe2ldItem.Text = "Doe2ld"
         '
         'menuAnalysisTwoWayTables
@@ -6857,7 +6857,7 @@ Partial Public NotInheritable Class PanelFrm
         '
         'menuCrossTabs1b
         '
-        Me.menuCrossTabs1b.Name = "menuCrossTabs1b"
+        Me.menuCrossTabs1b.Name = "P_164_menuCrossTabs1b"
         Me.menuCrossTabs1b.Text = "Cross Tabs1b"
         '
         'P_166_FreqTables_3
@@ -6871,17 +6871,17 @@ Partial Public NotInheritable Class PanelFrm
         '
         'menuCochQ1d
         '
-        Me.menuCochQ1d.Name = "menuCochQ1d"
+        Me.menuCochQ1d.Name = "P_305_menuCochQ1d"
         Me.menuCochQ1d.Text = "Coch Q1d"
         '
         'menuLogLin1e
         '
-        Me.menuLogLin1e.Name = "menuLogLin1e"
+        Me.menuLogLin1e.Name = "P_003_menuLogLin1e"
         Me.menuLogLin1e.Text = "Log Lin1e"
         '
         'menuManHan1b
         '
-        Me.menuManHan1b.Name = "menuManHan1b"
+        Me.menuManHan1b.Name = "P_070_menuManHan1b"
         Me.menuManHan1b.Text = "Man Han1b"
         '
         'separatorToolStripMenuItem79b
@@ -6911,7 +6911,7 @@ Partial Public NotInheritable Class PanelFrm
         '
         'menuHCluster2
         '
-        Me.menuHCluster2.Name = "menuHCluster2"
+        Me.menuHCluster2.Name = "P_006_menuHCluster2"
         Me.menuHCluster2.Text = "H Cluster2"
         '
         'menuClustHeapMap2

@@ -630,7 +630,8 @@ Partial Public NotInheritable Class PanelFrm
     ''' AucItem, ToleranceIntervalItem, DoeBibliographyItem, DoeTwoLevelItem, DoeTwoLevelDesignItem,
     ''' CorrespondenceAnalysisItem, MultidimensionalScalingItem, TolIntAltItem,
     ''' ToleranceIntervalMenuItem3, MethodComparisonToolStripMenuItem and Doe2ldItem lack the P_
-    ''' prefix. Any code that picks menu items by that prefix passes over them.
+    ''' prefix. Those that stand for a procedure carry it in the Name the designer gives them, which
+    ''' the menu hook reads; code that picks menu items by that prefix passes over the others.
     ''' </summary>
     Friend WithEvents AucItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents P_261_Circular_1 As System.Windows.Forms.ToolStripMenuItem

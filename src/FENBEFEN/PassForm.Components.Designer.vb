@@ -3110,7 +3110,7 @@ Partial Public NotInheritable Class PassForm
         '
         'Glm
         '
-        Me.Glm.Name = "Glm"
+        Me.Glm.Name = "P_002_Glm"
         Me.Glm.Text = "Glm"
         '
         'P_427_GLMFF
@@ -3138,7 +3138,7 @@ Partial Public NotInheritable Class PassForm
         '
         'Doe2Ld
         '
-        Me.Doe2Ld.Name = "Doe2Ld"
+        Me.Doe2Ld.Name = "P_027_Doe2Ld"
         Me.Doe2Ld.Text = "Doe2 Ld"
         '
         'P_262_NonDetects_1
@@ -3152,7 +3152,7 @@ Partial Public NotInheritable Class PassForm
         '
         'Auc
         '
-        Me.Auc.Name = "Auc"
+        Me.Auc.Name = "P_106_Auc"
         Me.Auc.Text = "Auc"
         '
         'Menu_Analysis_MASSAppraisal
@@ -3379,7 +3379,7 @@ Partial Public NotInheritable Class PassForm
         '
         'Doe2LoadItem
         '
-        Me.Doe2LoadItem.Name = "Doe2LoadItem"
+        Me.Doe2LoadItem.Name = "P_027_Doe2LoadItem"
         Me.Doe2LoadItem.Text = "Doe2 Load"
         '
         'P_028_RSReg_1
@@ -3761,7 +3761,7 @@ Partial Public NotInheritable Class PassForm
         '
         'PrincipalComponents
         '
-        Me.PrincipalComponents.Name = "PrincipalComponents"
+        Me.PrincipalComponents.Name = "P_053_PrincipalComponents"
         Me.PrincipalComponents.Text = "Principal Components"
         '
         'ToolStripSeparator112
@@ -3775,7 +3775,7 @@ Partial Public NotInheritable Class PassForm
         '
         'EstimatedCovariance
         '
-        Me.EstimatedCovariance.Name = "EstimatedCovariance"
+        Me.EstimatedCovariance.Name = "P_047_EstimatedCovariance"
         Me.EstimatedCovariance.Text = "Estimated Covariance"
         '
         'ToolStripMenuItem22
@@ -5590,7 +5590,7 @@ Partial Public NotInheritable Class PassForm
         '
         'ptBiserialCorr9MenuItem
         '
-        Me.ptBiserialCorr9MenuItem.Name = "ptBiserialCorr9MenuItem"
+        Me.ptBiserialCorr9MenuItem.Name = "P_303_ptBiserialCorr9MenuItem"
         Me.ptBiserialCorr9MenuItem.Text = "pt Biserial Corr9"
         '
         'toolStripSeparator109
@@ -5599,7 +5599,7 @@ Partial Public NotInheritable Class PassForm
         '
         'boxCoxLinReg1MenuItem
         '
-        Me.boxCoxLinReg1MenuItem.Name = "boxCoxLinReg1MenuItem"
+        Me.boxCoxLinReg1MenuItem.Name = "P_302_boxCoxLinReg1MenuItem"
         Me.boxCoxLinReg1MenuItem.Text = "box Cox Lin Reg1"
         '
         'toolStripSeparator35
@@ -5613,7 +5613,7 @@ Partial Public NotInheritable Class PassForm
         '
         'itemAn1dMenuItem
         '
-        Me.itemAn1dMenuItem.Name = "itemAn1dMenuItem"
+        Me.itemAn1dMenuItem.Name = "P_049_itemAn1dMenuItem"
         Me.itemAn1dMenuItem.Text = "item An1d"
         '
         'toolStripSeparator34
@@ -5622,12 +5622,12 @@ Partial Public NotInheritable Class PassForm
         '
         'blandAltman81MenuItem
         '
-        Me.blandAltman81MenuItem.Name = "blandAltman81MenuItem"
+        Me.blandAltman81MenuItem.Name = "P_307_blandAltman81MenuItem"
         Me.blandAltman81MenuItem.Text = "bland Altman81"
         '
         'linsCccMenuItem
         '
-        Me.linsCccMenuItem.Name = "linsCccMenuItem"
+        Me.linsCccMenuItem.Name = "P_121_linsCccMenuItem"
         Me.linsCccMenuItem.Text = "lins Ccc"
         '
         'toolStripSeparator103
@@ -5636,7 +5636,7 @@ Partial Public NotInheritable Class PassForm
         '
         'circCorr1aMenuItem
         '
-        Me.circCorr1aMenuItem.Name = "circCorr1aMenuItem"
+        Me.circCorr1aMenuItem.Name = "P_398_circCorr1aMenuItem"
         Me.circCorr1aMenuItem.Text = "circ Corr1a"
         '
         'Menu_Analysis_CurveFitting
@@ -5652,12 +5652,12 @@ Partial Public NotInheritable Class PassForm
         '
         'fracPolyRegMenuItem
         '
-        Me.fracPolyRegMenuItem.Name = "fracPolyRegMenuItem"
+        Me.fracPolyRegMenuItem.Name = "P_394_fracPolyRegMenuItem"
         Me.fracPolyRegMenuItem.Text = "frac Poly Reg"
         '
         'micMent1MenuItem
         '
-        Me.micMent1MenuItem.Name = "micMent1MenuItem"
+        Me.micMent1MenuItem.Name = "P_306_micMent1MenuItem"
         Me.micMent1MenuItem.Text = "mic Ment1"
         '
         'P_017_CurveFitRPF
@@ -5739,7 +5739,7 @@ Partial Public NotInheritable Class PassForm
         '
         'dssl2MenuItem
         '
-        Me.dssl2MenuItem.Name = "dssl2MenuItem"
+        Me.dssl2MenuItem.Name = "P_397_dssl2MenuItem"
         Me.dssl2MenuItem.Text = "dssl2"
         '
         'toolStripMenuItem9
@@ -5748,7 +5748,7 @@ Partial Public NotInheritable Class PassForm
         '
         'clustMeans3MenuItem
         '
-        Me.clustMeans3MenuItem.Name = "clustMeans3MenuItem"
+        Me.clustMeans3MenuItem.Name = "P_424_clustMeans3MenuItem"
         Me.clustMeans3MenuItem.Text = "clust Means3"
         '
         'toolStripSeparator158
@@ -5771,7 +5771,7 @@ Partial Public NotInheritable Class PassForm
         '
         'boxCox1MenuItem
         '
-        Me.boxCox1MenuItem.Name = "boxCox1MenuItem"
+        Me.boxCox1MenuItem.Name = "P_300_boxCox1MenuItem"
         Me.boxCox1MenuItem.Text = "box Cox1"
         '
         'P_023_DataScreening_1
@@ -5790,12 +5790,12 @@ Partial Public NotInheritable Class PassForm
         '
         'outlierTestMenuItem
         '
-        Me.outlierTestMenuItem.Name = "outlierTestMenuItem"
+        Me.outlierTestMenuItem.Name = "P_311_outlierTestMenuItem"
         Me.outlierTestMenuItem.Text = "outlier Test"
         '
         'normalityTestsMenuItem
         '
-        Me.normalityTestsMenuItem.Name = "normalityTestsMenuItem"
+        Me.normalityTestsMenuItem.Name = "P_331_normalityTestsMenuItem"
         Me.normalityTestsMenuItem.Text = "normality Tests"
         '
         'toolStripSeparator64
@@ -5804,7 +5804,7 @@ Partial Public NotInheritable Class PassForm
         '
         'AucMenuItem
         '
-        Me.AucMenuItem.Name = "AucMenuItem"
+        Me.AucMenuItem.Name = "P_106_AucMenuItem"
         Me.AucMenuItem.Text = "Auc"
         '
         'P_261_Circular_1
@@ -5814,7 +5814,7 @@ Partial Public NotInheritable Class PassForm
         '
         'ToleranceIntervalMenuItem
         '
-        Me.ToleranceIntervalMenuItem.Name = "ToleranceIntervalMenuItem"
+        Me.ToleranceIntervalMenuItem.Name = "P_186_ToleranceIntervalMenuItem"
         Me.ToleranceIntervalMenuItem.Text = "Tolerance Interval"
         '
         'toolStripSeparator69
@@ -5900,22 +5900,22 @@ Partial Public NotInheritable Class PassForm
         '
         'normalityTests2MenuItem
         '
-        Me.normalityTests2MenuItem.Name = "normalityTests2MenuItem"
+        Me.normalityTests2MenuItem.Name = "P_331_normalityTests2MenuItem"
         Me.normalityTests2MenuItem.Text = "normality Tests2"
         '
         'tolInt1bMenuItem
         '
-        Me.tolInt1bMenuItem.Name = "tolInt1bMenuItem"
+        Me.tolInt1bMenuItem.Name = "P_186_tolInt1bMenuItem"
         Me.tolInt1bMenuItem.Text = "tol Int1b"
         '
         'anova1W2MenuItem
         '
-        Me.anova1W2MenuItem.Name = "anova1W2MenuItem"
+        Me.anova1W2MenuItem.Name = "P_005_anova1W2MenuItem"
         Me.anova1W2MenuItem.Text = "anova1 W2"
         '
         'kapMeier5bMenuItem
         '
-        Me.kapMeier5bMenuItem.Name = "kapMeier5bMenuItem"
+        Me.kapMeier5bMenuItem.Name = "P_150_kapMeier5bMenuItem"
         Me.kapMeier5bMenuItem.Text = "kap Meier5b"
         '
         'menuAnalysisNonparametricsMwu
@@ -5926,22 +5926,22 @@ Partial Public NotInheritable Class PassForm
         '
         'tTest2_2MenuItem
         '
-        Me.tTest2_2MenuItem.Name = "tTest2_2MenuItem"
+        Me.tTest2_2MenuItem.Name = "P_012_tTest2_2MenuItem"
         Me.tTest2_2MenuItem.Text = "t Test2 2"
         '
         'tTest2Ni2MenuItem
         '
-        Me.tTest2Ni2MenuItem.Name = "tTest2Ni2MenuItem"
+        Me.tTest2Ni2MenuItem.Name = "P_316_tTest2Ni2MenuItem"
         Me.tTest2Ni2MenuItem.Text = "t Test2 Ni2"
         '
         'tTest2Ni2_2MenuItem
         '
-        Me.tTest2Ni2_2MenuItem.Name = "tTest2Ni2_2MenuItem"
+        Me.tTest2Ni2_2MenuItem.Name = "P_414_tTest2Ni2_2MenuItem"
         Me.tTest2Ni2_2MenuItem.Text = "t Test2 Ni2 2"
         '
         'tTestEq2MenuItem
         '
-        Me.tTestEq2MenuItem.Name = "tTestEq2MenuItem"
+        Me.tTestEq2MenuItem.Name = "P_317_tTestEq2MenuItem"
         Me.tTestEq2MenuItem.Text = "t Test Eq2"
         '
         'P_145_CrossOver_2
@@ -5951,17 +5951,17 @@ Partial Public NotInheritable Class PassForm
         '
         'crossOverNi2MenuItem
         '
-        Me.crossOverNi2MenuItem.Name = "crossOverNi2MenuItem"
+        Me.crossOverNi2MenuItem.Name = "P_415_crossOverNi2MenuItem"
         Me.crossOverNi2MenuItem.Text = "cross Over Ni2"
         '
         'crossOverSup2MenuItem
         '
-        Me.crossOverSup2MenuItem.Name = "crossOverSup2MenuItem"
+        Me.crossOverSup2MenuItem.Name = "P_416_crossOverSup2MenuItem"
         Me.crossOverSup2MenuItem.Text = "cross Over Sup2"
         '
         'crossOverEq2MenuItem
         '
-        Me.crossOverEq2MenuItem.Name = "crossOverEq2MenuItem"
+        Me.crossOverEq2MenuItem.Name = "P_417_crossOverEq2MenuItem"
         Me.crossOverEq2MenuItem.Text = "cross Over Eq2"
         '
         'menuAnalysisNonparametricsMcNemar
@@ -5972,17 +5972,17 @@ Partial Public NotInheritable Class PassForm
         '
         'mcNemar2MenuItem
         '
-        Me.mcNemar2MenuItem.Name = "mcNemar2MenuItem"
+        Me.mcNemar2MenuItem.Name = "P_339_mcNemar2MenuItem"
         Me.mcNemar2MenuItem.Text = "mc Nemar2"
         '
         'crossTabs1dMenuItem
         '
-        Me.crossTabs1dMenuItem.Name = "crossTabs1dMenuItem"
+        Me.crossTabs1dMenuItem.Name = "P_164_crossTabs1dMenuItem"
         Me.crossTabs1dMenuItem.Text = "cross Tabs1d"
         '
         'cochransQ3MenuItem
         '
-        Me.cochransQ3MenuItem.Name = "cochransQ3MenuItem"
+        Me.cochransQ3MenuItem.Name = "P_305_cochransQ3MenuItem"
         Me.cochransQ3MenuItem.Text = "cochrans Q3"
         '
         'P_262_NonDetects_2
@@ -5998,47 +5998,47 @@ Partial Public NotInheritable Class PassForm
         '
         'tTest1StMenuItem
         '
-        Me.tTest1StMenuItem.Name = "tTest1StMenuItem"
+        Me.tTest1StMenuItem.Name = "P_051_tTest1StMenuItem"
         Me.tTest1StMenuItem.Text = "t Test1 St"
         '
         'prdTTest123MenuItem
         '
-        Me.prdTTest123MenuItem.Name = "prdTTest123MenuItem"
+        Me.prdTTest123MenuItem.Name = "P_021_prdTTest123MenuItem"
         Me.prdTTest123MenuItem.Text = "prd T Test123"
         '
         'twoSttest123MenuItem
         '
-        Me.twoSttest123MenuItem.Name = "twoSttest123MenuItem"
+        Me.twoSttest123MenuItem.Name = "P_012_twoSttest123MenuItem"
         Me.twoSttest123MenuItem.Text = "two Sttest123"
         '
         'linReg123MenuItem
         '
-        Me.linReg123MenuItem.Name = "linReg123MenuItem"
+        Me.linReg123MenuItem.Name = "P_153_linReg123MenuItem"
         Me.linReg123MenuItem.Text = "lin Reg123"
         '
         'cfGen12MenuItem
         '
-        Me.cfGen12MenuItem.Name = "cfGen12MenuItem"
+        Me.cfGen12MenuItem.Name = "P_177_cfGen12MenuItem"
         Me.cfGen12MenuItem.Text = "cf Gen12"
         '
         'micMen122MenuItem
         '
-        Me.micMen122MenuItem.Name = "micMen122MenuItem"
+        Me.micMen122MenuItem.Name = "P_306_micMen122MenuItem"
         Me.micMen122MenuItem.Text = "mic Men122"
         '
         'hotel1s123MenuItem
         '
-        Me.hotel1s123MenuItem.Name = "hotel1s123MenuItem"
+        Me.hotel1s123MenuItem.Name = "P_155_hotel1s123MenuItem"
         Me.hotel1s123MenuItem.Text = "hotel1s123"
         '
         'hotel2123MenuItem
         '
-        Me.hotel2123MenuItem.Name = "hotel2123MenuItem"
+        Me.hotel2123MenuItem.Name = "P_154_hotel2123MenuItem"
         Me.hotel2123MenuItem.Text = "hotel2123"
         '
         'kapMir123MenuItem
         '
-        Me.kapMir123MenuItem.Name = "kapMir123MenuItem"
+        Me.kapMir123MenuItem.Name = "P_150_kapMir123MenuItem"
         Me.kapMir123MenuItem.Text = "kap Mir123"
         '
         'menuAnalysisNonparametricsRoc
@@ -6049,22 +6049,22 @@ Partial Public NotInheritable Class PassForm
         '
         'rocOne1dMenuItem
         '
-        Me.rocOne1dMenuItem.Name = "rocOne1dMenuItem"
+        Me.rocOne1dMenuItem.Name = "P_377_rocOne1dMenuItem"
         Me.rocOne1dMenuItem.Text = "roc One1d"
         '
         'twoRocPaired2bMenuItem
         '
-        Me.twoRocPaired2bMenuItem.Name = "twoRocPaired2bMenuItem"
+        Me.twoRocPaired2bMenuItem.Name = "P_379_twoRocPaired2bMenuItem"
         Me.twoRocPaired2bMenuItem.Text = "two Roc Paired2b"
         '
         'twoRocIndGrp2bMenuItem
         '
-        Me.twoRocIndGrp2bMenuItem.Name = "twoRocIndGrp2bMenuItem"
+        Me.twoRocIndGrp2bMenuItem.Name = "P_378_twoRocIndGrp2bMenuItem"
         Me.twoRocIndGrp2bMenuItem.Text = "two Roc Ind Grp2b"
         '
         'runsAnalysis5MenuItem
         '
-        Me.runsAnalysis5MenuItem.Name = "runsAnalysis5MenuItem"
+        Me.runsAnalysis5MenuItem.Name = "P_334_runsAnalysis5MenuItem"
         Me.runsAnalysis5MenuItem.Text = "runs Analysis5"
         '
         'menuAnalysisNonparametricsSign
@@ -6075,12 +6075,12 @@ Partial Public NotInheritable Class PassForm
         '
         'tTest23MenuItem
         '
-        Me.tTest23MenuItem.Name = "tTest23MenuItem"
+        Me.tTest23MenuItem.Name = "P_051_tTest23MenuItem"
         Me.tTest23MenuItem.Text = "t Test23"
         '
         'pairTest23MenuItem
         '
-        Me.pairTest23MenuItem.Name = "pairTest23MenuItem"
+        Me.pairTest23MenuItem.Name = "P_021_pairTest23MenuItem"
         Me.pairTest23MenuItem.Text = "pair Test23"
         '
         'menuAnalysisNonparametricsSpearman
@@ -6091,17 +6091,17 @@ Partial Public NotInheritable Class PassForm
         '
         'corr1gMenuItem
         '
-        Me.corr1gMenuItem.Name = "corr1gMenuItem"
+        Me.corr1gMenuItem.Name = "P_374_corr1gMenuItem"
         Me.corr1gMenuItem.Text = "corr1g"
         '
         'corrMat2MenuItem
         '
-        Me.corrMat2MenuItem.Name = "corrMat2MenuItem"
+        Me.corrMat2MenuItem.Name = "P_056_corrMat2MenuItem"
         Me.corrMat2MenuItem.Text = "corr Mat2"
         '
         'linReg3MenuItem
         '
-        Me.linReg3MenuItem.Name = "linReg3MenuItem"
+        Me.linReg3MenuItem.Name = "P_153_linReg3MenuItem"
         Me.linReg3MenuItem.Text = "lin Reg3"
         '
         'menuAnalysisNonparametricsWilcoxon
@@ -6127,7 +6127,7 @@ Partial Public NotInheritable Class PassForm
         '
         'subSelMenuItem
         '
-        Me.subSelMenuItem.Name = "subSelMenuItem"
+        Me.subSelMenuItem.Name = "P_159_subSelMenuItem"
         Me.subSelMenuItem.Text = "sub Sel"
         '
         'P_058_VarSel
@@ -6141,7 +6141,7 @@ Partial Public NotInheritable Class PassForm
         '
         'clr0MenuItem
         '
-        Me.clr0MenuItem.Name = "clr0MenuItem"
+        Me.clr0MenuItem.Name = "P_381_clr0MenuItem"
         Me.clr0MenuItem.Text = "clr0"
         '
         'P_162_CoxReg_3
@@ -6156,7 +6156,7 @@ Partial Public NotInheritable Class PassForm
         '
         'geoReg0MenuItem
         '
-        Me.geoReg0MenuItem.Name = "geoReg0MenuItem"
+        Me.geoReg0MenuItem.Name = "P_384_geoReg0MenuItem"
         Me.geoReg0MenuItem.Text = "geo Reg0"
         '
         'P_390_LogReg_2
@@ -6166,7 +6166,7 @@ Partial Public NotInheritable Class PassForm
         '
         'negBinReg0MenuItem
         '
-        Me.negBinReg0MenuItem.Name = "negBinReg0MenuItem"
+        Me.negBinReg0MenuItem.Name = "P_383_negBinReg0MenuItem"
         Me.negBinReg0MenuItem.Text = "neg Bin Reg0"
         '
         'P_160_PoiReg_2
@@ -6187,7 +6187,7 @@ Partial Public NotInheritable Class PassForm
         '
         'harmReg1MenuItem
         '
-        Me.harmReg1MenuItem.Name = "harmReg1MenuItem"
+        Me.harmReg1MenuItem.Name = "P_318_harmReg1MenuItem"
         Me.harmReg1MenuItem.Text = "harm Reg1"
         '
         'toolStripSeparator96
@@ -6196,7 +6196,7 @@ Partial Public NotInheritable Class PassForm
         '
         'tsls1bMenuItem
         '
-        Me.tsls1bMenuItem.Name = "tsls1bMenuItem"
+        Me.tsls1bMenuItem.Name = "P_385_tsls1bMenuItem"
         Me.tsls1bMenuItem.Text = "tsls1b"
         '
         'Menu_Analysis_Reliability
@@ -6240,17 +6240,17 @@ Partial Public NotInheritable Class PassForm
         '
         'coxRegNi4MenuItem
         '
-        Me.coxRegNi4MenuItem.Name = "coxRegNi4MenuItem"
+        Me.coxRegNi4MenuItem.Name = "P_421_coxRegNi4MenuItem"
         Me.coxRegNi4MenuItem.Text = "cox Reg Ni4"
         '
         'coxRegSup4MenuItem
         '
-        Me.coxRegSup4MenuItem.Name = "coxRegSup4MenuItem"
+        Me.coxRegSup4MenuItem.Name = "P_422_coxRegSup4MenuItem"
         Me.coxRegSup4MenuItem.Text = "cox Reg Sup4"
         '
         'coxRegEq4MenuItem
         '
-        Me.coxRegEq4MenuItem.Name = "coxRegEq4MenuItem"
+        Me.coxRegEq4MenuItem.Name = "P_423_coxRegEq4MenuItem"
         Me.coxRegEq4MenuItem.Text = "cox Reg Eq4"
         '
         'toolStripSeparator89
@@ -6292,7 +6292,7 @@ Partial Public NotInheritable Class PassForm
         '
         'TolIntOneB
         '
-        Me.TolIntOneB.Name = "TolIntOneB"
+        Me.TolIntOneB.Name = "P_186_TolIntOneB"
         Me.TolIntOneB.Text = "Tol Int One B"
         '
         'toolStripSeparator128
@@ -6301,12 +6301,12 @@ Partial Public NotInheritable Class PassForm
         '
         'clustRates5MenuItem
         '
-        Me.clustRates5MenuItem.Name = "clustRates5MenuItem"
+        Me.clustRates5MenuItem.Name = "P_426_clustRates5MenuItem"
         Me.clustRates5MenuItem.Text = "clust Rates5"
         '
         'survParmConvTool1dMenuItem
         '
-        Me.survParmConvTool1dMenuItem.Name = "survParmConvTool1dMenuItem"
+        Me.survParmConvTool1dMenuItem.Name = "P_139_survParmConvTool1dMenuItem"
         Me.survParmConvTool1dMenuItem.Text = "surv Parm Conv Tool1d"
         '
         'P_184_TimeCalc1b
@@ -6322,7 +6322,7 @@ Partial Public NotInheritable Class PassForm
         '
         'rocOne1aMenuItem
         '
-        Me.rocOne1aMenuItem.Name = "rocOne1aMenuItem"
+        Me.rocOne1aMenuItem.Name = "P_377_rocOne1aMenuItem"
         Me.rocOne1aMenuItem.Text = "roc One1a"
         '
         'toolStripSeparator106
@@ -6331,12 +6331,12 @@ Partial Public NotInheritable Class PassForm
         '
         'twoRocPairedMenuItem
         '
-        Me.twoRocPairedMenuItem.Name = "twoRocPairedMenuItem"
+        Me.twoRocPairedMenuItem.Name = "P_379_twoRocPairedMenuItem"
         Me.twoRocPairedMenuItem.Text = "two Roc Paired"
         '
         'twoRocIndGrpMenuItem
         '
-        Me.twoRocIndGrpMenuItem.Name = "twoRocIndGrpMenuItem"
+        Me.twoRocIndGrpMenuItem.Name = "P_378_twoRocIndGrpMenuItem"
         Me.twoRocIndGrpMenuItem.Text = "two Roc Ind Grp"
         '
         'toolStripSeparator95
@@ -6345,7 +6345,7 @@ Partial Public NotInheritable Class PassForm
         '
         'roc1bMenuItem
         '
-        Me.roc1bMenuItem.Name = "roc1bMenuItem"
+        Me.roc1bMenuItem.Name = "P_182_roc1bMenuItem"
         Me.roc1bMenuItem.Text = "roc1b"
         '
         'toolStripMenuItem30
@@ -6360,17 +6360,17 @@ Partial Public NotInheritable Class PassForm
         '
         'conTables1aMenuItem
         '
-        Me.conTables1aMenuItem.Name = "conTables1aMenuItem"
+        Me.conTables1aMenuItem.Name = "P_164_conTables1aMenuItem"
         Me.conTables1aMenuItem.Text = "con Tables1a"
         '
         'freqTables1gMenuItem
         '
-        Me.freqTables1gMenuItem.Name = "freqTables1gMenuItem"
+        Me.freqTables1gMenuItem.Name = "P_166_freqTables1gMenuItem"
         Me.freqTables1gMenuItem.Text = "freq Tables1g"
         '
         'cochransQ1gMenuItem
         '
-        Me.cochransQ1gMenuItem.Name = "cochransQ1gMenuItem"
+        Me.cochransQ1gMenuItem.Name = "P_305_cochransQ1gMenuItem"
         Me.cochransQ1gMenuItem.Text = "cochrans Q1g"
         '
         'toolStripSeparator119
@@ -6379,12 +6379,12 @@ Partial Public NotInheritable Class PassForm
         '
         'summaryTables1fMenuItem
         '
-        Me.summaryTables1fMenuItem.Name = "summaryTables1fMenuItem"
+        Me.summaryTables1fMenuItem.Name = "P_393_summaryTables1fMenuItem"
         Me.summaryTables1fMenuItem.Text = "summary Tables1f"
         '
         'sumLists123MenuItem
         '
-        Me.sumLists123MenuItem.Name = "sumLists123MenuItem"
+        Me.sumLists123MenuItem.Name = "P_397_sumLists123MenuItem"
         Me.sumLists123MenuItem.Text = "sum Lists123"
         '
         'toolStripSeparator159
@@ -6393,12 +6393,12 @@ Partial Public NotInheritable Class PassForm
         '
         'clustMeans4MenuItem
         '
-        Me.clustMeans4MenuItem.Name = "clustMeans4MenuItem"
+        Me.clustMeans4MenuItem.Name = "P_424_clustMeans4MenuItem"
         Me.clustMeans4MenuItem.Text = "clust Means4"
         '
         'clustProps4MenuItem
         '
-        Me.clustProps4MenuItem.Name = "clustProps4MenuItem"
+        Me.clustProps4MenuItem.Name = "P_425_clustProps4MenuItem"
         Me.clustProps4MenuItem.Text = "clust Props4"
         '
         'ToolStripSeparator134
@@ -6407,17 +6407,17 @@ Partial Public NotInheritable Class PassForm
         '
         'PairedTNiMenuItem
         '
-        Me.PairedTNiMenuItem.Name = "PairedTNiMenuItem"
+        Me.PairedTNiMenuItem.Name = "P_313_PairedTNiMenuItem"
         Me.PairedTNiMenuItem.Text = "Paired T Ni"
         '
         'PairedTSupMenuItem
         '
-        Me.PairedTSupMenuItem.Name = "PairedTSupMenuItem"
+        Me.PairedTSupMenuItem.Name = "P_410_PairedTSupMenuItem"
         Me.PairedTSupMenuItem.Text = "Paired T Sup"
         '
         'PairedTEqMenuItem
         '
-        Me.PairedTEqMenuItem.Name = "PairedTEqMenuItem"
+        Me.PairedTEqMenuItem.Name = "P_312_PairedTEqMenuItem"
         Me.PairedTEqMenuItem.Text = "Paired T Eq"
         '
         'MenuAnalysisTTestTwo
@@ -6428,12 +6428,12 @@ Partial Public NotInheritable Class PassForm
         '
         'TTest2_1MenuItem
         '
-        Me.TTest2_1MenuItem.Name = "TTest2_1MenuItem"
+        Me.TTest2_1MenuItem.Name = "P_012_TTest2_1MenuItem"
         Me.TTest2_1MenuItem.Text = "T Test2 1"
         '
         'TTest2MsdMenuItem
         '
-        Me.TTest2MsdMenuItem.Name = "TTest2MsdMenuItem"
+        Me.TTest2MsdMenuItem.Name = "P_016_TTest2MsdMenuItem"
         Me.TTest2MsdMenuItem.Text = "T Test2 Msd"
         '
         'ToolStripSeparator39
@@ -6442,17 +6442,17 @@ Partial Public NotInheritable Class PassForm
         '
         'TTest2NiMenuItem
         '
-        Me.TTest2NiMenuItem.Name = "TTest2NiMenuItem"
+        Me.TTest2NiMenuItem.Name = "P_316_TTest2NiMenuItem"
         Me.TTest2NiMenuItem.Text = "T Test2 Ni"
         '
         'TTest2Ni2bMenuItem
         '
-        Me.TTest2Ni2bMenuItem.Name = "TTest2Ni2bMenuItem"
+        Me.TTest2Ni2bMenuItem.Name = "P_414_TTest2Ni2bMenuItem"
         Me.TTest2Ni2bMenuItem.Text = "T Test2 Ni2b"
         '
         'TTestEqMenuItem
         '
-        Me.TTestEqMenuItem.Name = "TTestEqMenuItem"
+        Me.TTestEqMenuItem.Name = "P_317_TTestEqMenuItem"
         Me.TTestEqMenuItem.Text = "T Test Eq"
         '
         'ToolStripSeparator135
@@ -6461,7 +6461,7 @@ Partial Public NotInheritable Class PassForm
         '
         'TTest2Gs1MenuItem
         '
-        Me.TTest2Gs1MenuItem.Name = "TTest2Gs1MenuItem"
+        Me.TTest2Gs1MenuItem.Name = "P_400_TTest2Gs1MenuItem"
         Me.TTest2Gs1MenuItem.Text = "T Test2 Gs1"
         '
         'ToolStripSeparator136
@@ -6470,12 +6470,12 @@ Partial Public NotInheritable Class PassForm
         '
         'Ancova2g3MenuItem
         '
-        Me.Ancova2g3MenuItem.Name = "Ancova2g3MenuItem"
+        Me.Ancova2g3MenuItem.Name = "P_430_Ancova2g3MenuItem"
         Me.Ancova2g3MenuItem.Text = "Ancova2g3"
         '
         'BoxCox1Way2MenuItem
         '
-        Me.BoxCox1Way2MenuItem.Name = "BoxCox1Way2MenuItem"
+        Me.BoxCox1Way2MenuItem.Name = "P_301_BoxCox1Way2MenuItem"
         Me.BoxCox1Way2MenuItem.Text = "Box Cox1 Way2"
         '
         'ToolStripSeparator40
@@ -6499,17 +6499,17 @@ Partial Public NotInheritable Class PassForm
         '
         'CrossOverNiMenuItem
         '
-        Me.CrossOverNiMenuItem.Name = "CrossOverNiMenuItem"
+        Me.CrossOverNiMenuItem.Name = "P_415_CrossOverNiMenuItem"
         Me.CrossOverNiMenuItem.Text = "Cross Over Ni"
         '
         'CrossOverSupMenuItem
         '
-        Me.CrossOverSupMenuItem.Name = "CrossOverSupMenuItem"
+        Me.CrossOverSupMenuItem.Name = "P_416_CrossOverSupMenuItem"
         Me.CrossOverSupMenuItem.Text = "Cross Over Sup"
         '
         'CrossOverEqMenuItem
         '
-        Me.CrossOverEqMenuItem.Name = "CrossOverEqMenuItem"
+        Me.CrossOverEqMenuItem.Name = "P_417_CrossOverEqMenuItem"
         Me.CrossOverEqMenuItem.Text = "Cross Over Eq"
         '
         'ToolStripSeparator36
@@ -6543,7 +6543,7 @@ Partial Public NotInheritable Class PassForm
         '
         'BlandAltman82MenuItem
         '
-        Me.BlandAltman82MenuItem.Name = "BlandAltman82MenuItem"
+        Me.BlandAltman82MenuItem.Name = "P_307_BlandAltman82MenuItem"
         Me.BlandAltman82MenuItem.Text = "Bland Altman82"
         '
         'ToolStripMenuItem20
@@ -6552,7 +6552,7 @@ Partial Public NotInheritable Class PassForm
         '
         'Doe2Ld2
         '
-        Me.Doe2Ld2.Name = "Doe2Ld2"
+        Me.Doe2Ld2.Name = "P_027_Doe2Ld2"
         Me.Doe2Ld2.Text = "Doe2 Ld2"
         '
         'MenuAnalysisTwoWayTables
@@ -6563,7 +6563,7 @@ Partial Public NotInheritable Class PassForm
         '
         'CrossTabs1bMenuItem
         '
-        Me.CrossTabs1bMenuItem.Name = "CrossTabs1bMenuItem"
+        Me.CrossTabs1bMenuItem.Name = "P_164_CrossTabs1bMenuItem"
         Me.CrossTabs1bMenuItem.Text = "Cross Tabs1b"
         '
         'P_166_FreqTables_3
@@ -6577,17 +6577,17 @@ Partial Public NotInheritable Class PassForm
         '
         'CochQ1dMenuItem
         '
-        Me.CochQ1dMenuItem.Name = "CochQ1dMenuItem"
+        Me.CochQ1dMenuItem.Name = "P_305_CochQ1dMenuItem"
         Me.CochQ1dMenuItem.Text = "Coch Q1d"
         '
         'LogLin1eMenuItem
         '
-        Me.LogLin1eMenuItem.Name = "LogLin1eMenuItem"
+        Me.LogLin1eMenuItem.Name = "P_003_LogLin1eMenuItem"
         Me.LogLin1eMenuItem.Text = "Log Lin1e"
         '
         'ManHan1bMenuItem
         '
-        Me.ManHan1bMenuItem.Name = "ManHan1bMenuItem"
+        Me.ManHan1bMenuItem.Name = "P_070_ManHan1bMenuItem"
         Me.ManHan1bMenuItem.Text = "Man Han1b"
         '
         'ToolStripMenuItem79
@@ -6605,7 +6605,7 @@ Partial Public NotInheritable Class PassForm
         '
         'ClustHeapMapMenuItem
         '
-        Me.ClustHeapMapMenuItem.Name = "ClustHeapMapMenuItem"
+        Me.ClustHeapMapMenuItem.Name = "P_282_ClustHeapMapMenuItem"
         Me.ClustHeapMapMenuItem.Text = "Clust Heap Map"
         '
         'MenuGraphicsDendrograms
@@ -6616,12 +6616,12 @@ Partial Public NotInheritable Class PassForm
         '
         'HCluster2MenuItem
         '
-        Me.HCluster2MenuItem.Name = "HCluster2MenuItem"
+        Me.HCluster2MenuItem.Name = "P_006_HCluster2MenuItem"
         Me.HCluster2MenuItem.Text = "H Cluster2"
         '
         'ClustHeapMap2MenuItem
         '
-        Me.ClustHeapMap2MenuItem.Name = "ClustHeapMap2MenuItem"
+        Me.ClustHeapMap2MenuItem.Name = "P_282_ClustHeapMap2MenuItem"
         Me.ClustHeapMap2MenuItem.Text = "Clust Heap Map2"
         '
         'MenuGraphicsHeatMaps
@@ -6632,7 +6632,7 @@ Partial Public NotInheritable Class PassForm
         '
         'ClustHeapMap3MenuItem
         '
-        Me.ClustHeapMap3MenuItem.Name = "ClustHeapMap3MenuItem"
+        Me.ClustHeapMap3MenuItem.Name = "P_282_ClustHeapMap3MenuItem"
         Me.ClustHeapMap3MenuItem.Text = "Clust Heap Map3"
         '
         'ToolStripMenuItem96
@@ -6641,7 +6641,7 @@ Partial Public NotInheritable Class PassForm
         '
         'SurfacePlot3MenuItem
         '
-        Me.SurfacePlot3MenuItem.Name = "SurfacePlot3MenuItem"
+        Me.SurfacePlot3MenuItem.Name = "P_092_SurfacePlot3MenuItem"
         Me.SurfacePlot3MenuItem.Text = "Surface Plot3"
         '
         'P_075_ContourPlot3

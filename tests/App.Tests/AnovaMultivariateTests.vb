@@ -6,14 +6,6 @@ Imports Reporting
 ''' </summary>
 Public Class AnovaMultivariateTests
 
-    ''' <summary>An item of the menu of a panel opened from the navigator (the correlation matrix's), where 47 and 53 are reached.</summary>
-    Private Shared Function OnPanelMenu(ByVal item As Func(Of FENBEFEN.PanelFrm, ToolStripMenuItem)) As Func(Of FENBEFEN.PassForm, ToolStripMenuItem)
-        Return Function(n)
-                   n.P_056_CorrMat_1.PerformClick()
-                   Return item(ReportSettings.PanelForms(56))
-               End Function
-    End Function
-
     ''' <summary>
     ''' Discriminant analysis (46) of three groups of four on two variables, group means (2, 2),
     ''' (4, 4), (6, 6): W = 6 I, B = 32 J, so W^-1 B has the eigenvalue 64 / 6 = 10.666667 (the
@@ -52,7 +44,7 @@ Public Class AnovaMultivariateTests
     <Fact>
     Public Sub PrincipalComponents()
         Dim rows()() As String = {({"2", "4", "1"}), ({"3", "5", "3"}), ({"5", "6", "2"}), ({"6", "9", "5"}), ({"8", "9", "4"}), ({"9", "12", "6"})}
-        Dim report = MultivariateTests.RunFromNavigator(rows, OnPanelMenu(Function(m) m.P_053_PCA), 53,
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.PrincipalComponents, 53,
             Sub(p)
                 p.Textbox1(1).Text = "1 2 3"
                 p.Combobox1(7).Text = "100"
@@ -111,7 +103,7 @@ Public Class AnovaMultivariateTests
     <Fact>
     Public Sub EqualCovariancesBoxsM()
         Dim rows()() As String = {({"1", "2", "3"}), ({"1", "4", "5"}), ({"1", "3", "7"}), ({"1", "5", "6"}), ({"1", "6", "9"}), ({"2", "5", "6"}), ({"2", "7", "9"}), ({"2", "6", "8"}), ({"2", "8", "11"}), ({"2", "9", "10"})}
-        Dim report = MultivariateTests.RunFromNavigator(rows, OnPanelMenu(Function(m) m.P_047_ECov), 47,
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.EstimatedCovariance, 47,
             Sub(p)
                 p.Textbox1(1).Text = "1"
                 p.Textbox1(2).Text = "2 3"

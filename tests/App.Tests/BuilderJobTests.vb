@@ -66,11 +66,8 @@ Public Class BuilderJobTests
     Public Sub TwoLevelDesignEffects()
         Dim rows()() As String = {({"31", "-1", "-1"}), ({"47", "1", "-1"}), ({"39", "-1", "1"}), ({"75", "1", "1"})}
         ' Response C1, factors C2 C3, no decimals; as the panel has them: no blocks, every
-        ' interaction, alpha 0.05, the effect plot off. Its menu item is on the panel window's menu.
-        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n)
-                                                                   n.P_056_CorrMat_1.PerformClick()
-                                                                   Return ReportSettings.PanelForms(56).P_027_DOE2LD_1
-                                                               End Function, 27,
+        ' interaction, alpha 0.05, the effect plot off.
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.Doe2Ld, 27,
             Sub(p)
                 p.Textbox1(1).Text = "1"
                 p.Textbox1(3).Text = "2 3"

@@ -194,12 +194,7 @@ Public Class SurvivalTests
     <Fact>
     Public Sub AreaUnderTheCurve()
         Dim rows()() As String = {({"6", "3", "A"}), ({"0", "0", "A"}), ({"1", "0", "B"}), ({"4", "1", "A"}), ({"3", "2", "B"}), ({"2", "4", "A"}), ({"1", "4", "B"})}
-        ' Its menu item is on the procedure windows' menu: the correlation window's, opened first.
-        Dim report = MultivariateTests.RunFromNavigator(rows,
-            Function(n)
-                n.P_056_CorrMat_1.PerformClick()
-                Return ReportSettings.PanelForms(56).P_106_AUC_1
-            End Function, 106,
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.AucMenuItem, 106,
             Sub(p)
                 p.Textbox1(1).Text = "1"
                 p.Textbox1(2).Text = "2"
