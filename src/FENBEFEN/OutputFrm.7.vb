@@ -392,9 +392,9 @@ Partial Public NotInheritable Class OutputFrm
         Dim s As String = CType(sender, System.Windows.Forms.ToolStripMenuItem).Text
         Dim p As String = (Reporting.StringTable.GetString(29085))
         Reporting.ValueFormatter.TrimText(s, p)
-        textControl1.ZoomFactor = CType(s, Integer)
-        ' Keeps the zoom box in step with the zoom chosen from the menu.
-        FormatComboBox.Text = textControl1.ZoomFactor
+        ' A zoom chosen here drops any fit mode, and the slider and the zoom box follow it.
+        SetPageFitState(_PageFit.Normal, False)
+        UpdateZoomControls(CType(s, Integer))
     End Sub
 
 #End Region

@@ -182,7 +182,8 @@ Module ReportSettings
     End Structure
 
     ''' <summary>
-    ''' How the screen scales: its resolution in dots per inch and the factor against 96.
+    ''' How the screen scales: its resolution in dots per inch, which ScaleFactor holds too, as the
+    ''' page-fit zoom's divisors (ReportPrinter.CalculateMargins) expect.
     ''' </summary>
     Public Structure ScreenScaling
         Public CurrentResolutionScale As Single
@@ -515,7 +516,7 @@ Module ReportSettings
                 Using g As Graphics = Graphics.FromHwnd(IntPtr.Zero)
                     _imageScaling.CurrentResolutionScale = g.DpiX
                 End Using
-                _imageScaling.ScaleFactor = _imageScaling.CurrentResolutionScale / 96.0
+                _imageScaling.ScaleFactor = _imageScaling.CurrentResolutionScale
                 _imageScaling.ShowToolbarImages = True
             End If
             Return _imageScaling

@@ -53,6 +53,32 @@ Public Class ReportWindowTests
         Next
     End Sub
 
+    ''' <summary>
+    ''' View > Fit to Width zooms the page, 8.5 inches wide, to the report's width less a margin:
+    ''' within 3% under 100 W / (8.5 dpi) on a report W pixels wide (117 of 118.6 on 968 at 96 dpi;
+    ''' it was 400). Zoom 50 then the + button gives 60, a step from 50 (it stepped from the
+    ''' slider's old place).
+    ''' </summary>
+    <Fact>
+    Public Sub FitToWidthFillsTheWidthAndPlusStepsFromTheChosenZoom()
+        Dim window = ReportWindow()
+        window.Menu_View_FittoWidth.PerformClick()
+        Dim fit As Double = 100 * window.textControl1.Width / (8.5 * window.CreateGraphics().DpiX)
+        Assert.InRange(window.textControl1.ZoomFactor, 0.97 * fit, fit)
+        window.Menu_View_Zoom_50.PerformClick()
+        ' The + button, held down for a tenth of a second.
+        Dim press = Sub(name As String) GetType(Control).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(window.ExitButton, {New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)})
+        Using release As New Timer With {.Interval = 100}
+            AddHandler release.Tick, Sub()
+                                         release.Stop()
+                                         press("OnMouseUp")
+                                     End Sub
+            release.Start()
+            press("OnMouseDown")
+        End Using
+        Assert.Equal(60, window.textControl1.ZoomFactor)
+    End Sub
+
     <Fact>
     Public Sub EditCopyPutsTheSelectedReportOnTheClipboard()
         Dim window = ReportWindow()
