@@ -1850,26 +1850,31 @@ Partial Public NotInheritable Class PanelFrm
         '
         Me.Menu_Window_OutputSaved1.Name = "Menu_Window_OutputSaved1"
         Me.Menu_Window_OutputSaved1.Text = "Output Saved1"
+        Me.Menu_Window_OutputSaved1.Visible = False
         '
         'Menu_Window_OutputSaved2
         '
         Me.Menu_Window_OutputSaved2.Name = "Menu_Window_OutputSaved2"
         Me.Menu_Window_OutputSaved2.Text = "Output Saved2"
+        Me.Menu_Window_OutputSaved2.Visible = False
         '
         'Menu_Window_OutputSaved3
         '
         Me.Menu_Window_OutputSaved3.Name = "Menu_Window_OutputSaved3"
         Me.Menu_Window_OutputSaved3.Text = "Output Saved3"
+        Me.Menu_Window_OutputSaved3.Visible = False
         '
         'Menu_Window_OutputSaved4
         '
         Me.Menu_Window_OutputSaved4.Name = "Menu_Window_OutputSaved4"
         Me.Menu_Window_OutputSaved4.Text = "Output Saved4"
+        Me.Menu_Window_OutputSaved4.Visible = False
         '
         'Menu_Window_OutputSaved5
         '
         Me.Menu_Window_OutputSaved5.Name = "Menu_Window_OutputSaved5"
         Me.Menu_Window_OutputSaved5.Text = "Output Saved5"
+        Me.Menu_Window_OutputSaved5.Visible = False
         '
         'ToolStripSeparator54
         '

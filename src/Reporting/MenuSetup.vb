@@ -388,7 +388,8 @@ Module MenuSetup
                 Case AppContext.ActiveDocument.GridWindow.Menu_Help_Tips.Name
                     Call AppContext.ActiveDocument.TipsWindow.ShowTips()
                 Case AppContext.ActiveDocument.GridWindow.Menu_Help_GettingStarted.Name, _
-                     AppContext.ActiveDocument.MainWindow.Menu_Help_GettingStarted.Name
+                     AppContext.ActiveDocument.MainWindow.Menu_Help_GettingStarted.Name, _
+                     AppContext.ActiveDocument.PassWindow.Menu_Help_GettingStartedWindow.Name
 
                     ' The owner form is set before PrepareForm runs. It is found by walking up
                     ' from the clicked item, so it is the window whose menu was used.

@@ -120,6 +120,22 @@ Public Class NavigatorTests
         panel.Menu_Window_PASSHome.PerformClick()
         Assert.True(nav.Visible)
         Assert.Equal("AboutWindow", ModalShownBy(Sub() panel.Menu_Help_About.PerformClick()))
+        panel.Menu_Help_GettingStartedWindow.PerformClick()
+        Assert.True(AppContext.ActiveDocument.GettingStartedWindow.Visible)
+        AppContext.ActiveDocument.GettingStartedWindow.Close()
+        panel.Close()
+    End Sub
+
+    ''' <summary>While no output is saved, the Window menus of the navigator and of a panel offer no Output Saved item (a click on one ended the program).</summary>
+    <Fact>
+    Public Sub WindowMenusOfferNoSavedOutputWhileNoneIsSaved()
+        Dim nav As FENBEFEN.PassForm = Navigator()
+        Dim panel As FENBEFEN.PanelFrm = OpenPanel(nav.P_056_CorrMat_1, 56)
+        For Each menu As ToolStripMenuItem In {nav.Menu_Window, panel.Menu_Window}
+            Dim saved = menu.DropDownItems.Cast(Of ToolStripItem)().Where(Function(i) i.Name.StartsWith("Menu_Window_OutputSaved")).ToList()
+            Assert.Equal(5, saved.Count)
+            Assert.DoesNotContain(saved, Function(i) i.Available)
+        Next
         panel.Close()
     End Sub
 
