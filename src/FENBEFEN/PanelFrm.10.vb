@@ -194,6 +194,10 @@ Partial Public NotInheritable Class PanelFrm
         DpiScaler.ScaleControls(mainPanel)
         SetMainPanel(CType(mainPanel, PanelNC))
         AddHandler GetGreenButton().Click, AddressOf OnNavButtonClick
+        AddHandler GetButtonA().MouseDown, AddressOf OnCollapseButtonMouseDown
+        AddHandler GetButtonA().KeyDown, AddressOf OnCollapseButtonKeyDown
+        AddHandler GetButtonA().MouseEnter, AddressOf OnCollapseButtonEnter
+        AddHandler GetButtonA().MouseLeave, AddressOf OnCollapseButtonLeave
         AddHandler GetRedButton().Click, AddressOf OnNavButtonClick
         AddHandler GetCancelButton().Click, AddressOf OnNavButtonClick
         AddHandler GetButtonOrangeL().Click, AddressOf OnNavButtonClick

@@ -161,6 +161,7 @@ Partial Public NotInheritable Class PanelFrm
         AddHandler GetMenuItemOne().Click, AddressOf OnRunClick
 
         AddHandler GetMenuEntry11().Click, AddressOf OnExecuteClick
+        AddHandler Menu_File.DropDownOpening, AddressOf UpdateMenuChecks
         AddHandler GetMenuEntry14().Click, AddressOf OnToggleFlagClick
 
         ' The run handler is on both items. SetEnabledState shows this one only while the window
@@ -350,7 +351,7 @@ Partial Public NotInheritable Class PanelFrm
     ''' Any nonzero setting shows as checked, not only 1.
     ''' </summary>
     Private Sub UpdateMenuChecks(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        GetMenuEntry11().Checked = (ReportSettings.CloseFormControl <> 0)
+        GetMenuEntry11().Checked = (ReportSettings.gwarnEMA <> 0)
         GetMenuEntry14().Checked = (ReportSettings.StatusBarControl <> 0)
     End Sub
 

@@ -7146,6 +7146,8 @@ Partial Public NotInheritable Class PanelFrm
         Me.MainSplitter.Dock = System.Windows.Forms.DockStyle.Fill
         Me.MainSplitter.Name = "MainSplitter"
         Me.MainSplitter.Panel1.Controls.Add(Me.SplitContainerA)
+        ' The bar over the header holds the button that collapses the header and brings it back.
+        Me.MainSplitter.Panel1.Controls.Add(Me.PanelCurvedD)
         Me.MainSplitter.Panel2.Controls.Add(Me.MainPanel2)
         '
         'RecentButton
@@ -7192,9 +7194,9 @@ Partial Public NotInheritable Class PanelFrm
         '
         'ButtonA
         '
-        Me.ButtonA.Location = New System.Drawing.Point(380, 2)
-        Me.ButtonA.Size = New System.Drawing.Size(90, 28)
+        Me.ButtonA.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ButtonA.Name = "ButtonA"
+        Me.ButtonA.Text = "Header"
         '
         'ButtonOrangeA
         '
@@ -7435,9 +7437,9 @@ Partial Public NotInheritable Class PanelFrm
         '
         'PanelCurvedD
         '
-        Me.PanelCurvedD.Location = New System.Drawing.Point(4192, 2)
-        Me.PanelCurvedD.Size = New System.Drawing.Size(100, 28)
+        Me.PanelCurvedD.Dock = System.Windows.Forms.DockStyle.Top
         Me.PanelCurvedD.Name = "PanelCurvedD"
+        Me.PanelCurvedD.Controls.Add(Me.ButtonA)
         '
         'PanelD
         '
