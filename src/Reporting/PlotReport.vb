@@ -25,7 +25,7 @@ Friend NotInheritable Class PlotReport
             Dim p As Integer = names.Length - 1, n As Integer = y.Length
             Dim largest As Integer = CInt(MathHelper.ReadDouble(cells(4).Values(0)))
             If largest < 1 OrElse largest > p Then largest = p
-            Dim total As Double = y.Sum(Function(v) (v - y.Average()) ^ 2)
+            Dim total As Double = SumOfSquares(y, x, New Integer() {})
             Dim fullMse As Double = SumOfSquares(y, x, Enumerable.Range(1, p).ToArray()) / (n - p - 1)
             Dim best(largest, 3) As Double
             Dim sixPlaces As String = ValueFormatter.GetFormat("6", 0)

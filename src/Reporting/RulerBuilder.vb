@@ -27,7 +27,7 @@ Friend NotInheritable Class RulerBuilder
             Dim method As Integer = CInt(MathHelper.ReadDouble(cells(3).Values(0)))
             Dim toEnter As Double = MathHelper.ReadDouble(cells(4).Values(0)), toRemove As Double = MathHelper.ReadDouble(cells(5).Values(0))
             Dim valueFormat As String = ValueFormatter.GetFormat(cells(6).Values(0), 0)
-            Dim total As Double = y.Sum(Function(v) (v - y.Average()) ^ 2)
+            Dim total As Double = PlotReport.SumOfSquares(y, x, New Integer() {})
             Dim model As New List(Of Integer)
             If method = 1 Then model.AddRange(Enumerable.Range(1, p))
 

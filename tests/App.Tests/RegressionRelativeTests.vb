@@ -116,6 +116,9 @@ Public Class RegressionRelativeTests
     Private Shared ReadOnly RegressionRows()() As String = Enumerable.Range(0, 8).Select(Function(i) New String() {
         {"5.1", "7.9", "11.2", "13.8", "17.1", "19.9", "23.2", "25.8"}(i), CStr(i + 1), {"2", "1", "4", "3", "6", "5", "8", "7"}(i), {"5", "3", "6", "2", "7", "1", "8", "4"}(i)}).ToArray()
 
+    ''' <summary>The same rows weighted 1 2 1 2 1 2 1 2 (column 5).</summary>
+    Private Shared ReadOnly WeightedRows()() As String = RegressionRows.Select(Function(r, i) r.Concat({CStr(1 + i Mod 2)}).ToArray()).ToArray()
+
     ''' <summary>
     ''' All possible regressions (54) of y on x1, x2, x3 (least squares worked outside the program):
     ''' the best single term x1, R-squared 0.999489, MSE 0.031905, Cp 34.285714 (against the full
@@ -137,6 +140,20 @@ Public Class RegressionRelativeTests
     End Sub
 
     ''' <summary>
+    ''' All possible regressions (54) of the weighted rows: R-squared is 1 - SSE / SST with SST the
+    ''' weighted sum of squares about the weighted mean, 558.27 (by exact fractions): x1 alone SSE
+    ''' 0.254043, R-squared 0.999545, adjusted 0.999469; x1 x2 R-squared 0.999947 (about the plain
+    ''' mean of the weighted responses they would be 0.999650, 0.999592 and 0.999960).
+    ''' </summary>
+    <Fact>
+    Public Sub AllPossibleRegressionsWeighted()
+        Dim report = MultivariateTests.RunWithFields(WeightedRows, Function(n) n.P_054_APReg, 54, 1, "1", 2, "5", 3, "2 3 4")
+        ReportRun.AssertShows(report, 0.999545, 0.0000005)
+        ReportRun.AssertShows(report, 0.999469, 0.0000005)
+        ReportRun.AssertShows(report, 0.999947, 0.0000005)
+    End Sub
+
+    ''' <summary>
     ''' Stepwise regression (61) of the same data: x1 enters, then x2 (partial F (SSE(x1) - SSE(x1,
     ''' x2)) / MSE(x1, x2) = 42.8571 on 1 and 5 df); x3 adds nothing (F 0) and the model is x1 x2.
     ''' </summary>
@@ -150,6 +167,19 @@ Public Class RegressionRelativeTests
         ReportRun.AssertShows(report, 42.8571, 0.00005)
         Assert.Contains("Entered", report)
         Assert.DoesNotContain("Removed", report)
+    End Sub
+
+    ''' <summary>
+    ''' Stepwise regression (61) of the weighted rows: x1 enters (R-squared 0.9995 against the
+    ''' weighted mean, 0.9997 against the plain mean of the weighted responses), then x2 (partial F
+    ''' 38.3027); the final R-squared is 0.9999 (1.0000 against the plain mean).
+    ''' </summary>
+    <Fact>
+    Public Sub StepwiseRegressionWeighted()
+        Dim report = MultivariateTests.RunWithFields(WeightedRows, Function(n) n.P_061_SWReg, 61, 1, "1", 2, "2 3 4", 7, "5")
+        ReportRun.AssertShows(report, 38.3027, 0.00005)
+        ReportRun.AssertShows(report, 0.9995, 0.00005)
+        Assert.Contains("R-squared" & Reporting.StringTable.GetString(327389) & "0.9999", report)
     End Sub
 
 End Class
