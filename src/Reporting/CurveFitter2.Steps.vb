@@ -34,7 +34,7 @@ Namespace Reporting
                 probability = -1.7E+308
                 If degreesFree > 0 AndAlso JacobianRow(ParamIndex) > 0 Then
                     t = FitType.FPT.Beta(ParamIndex) / JacobianRow(ParamIndex)
-                    probability = 1 - NormalDistribution.Scale(t, degreesFree)
+                    probability = 2 * (1 - NormalDistribution.Scale(Math.Abs(t), degreesFree))
                 End If
                 ReportPrinter.WriteRow(RowLabels(ParamIndex), 0, FitType.FPT.Beta(ParamIndex), FormatMode, JacobianRow(ParamIndex), FormatMode,
                     t, FormatMode, probability, FormatMode, FitType.FPT.Beta(ParamIndex) - multiplier * JacobianRow(ParamIndex), FormatMode,

@@ -5,12 +5,12 @@ Partial Friend NotInheritable Class ModelFitter2
 
 	Private Sub BuildEquationText()
 
-		' Option 2 starts the equation from the fitted intercept Beta(1), rounded to single
-		' precision. Any other mode starts from a constant 1.
+		' The equation starts from the fitted intercept Beta(1), rounded to single precision under
+		' option 2.
 		If (OutputMode = 2) Then
 			ModelText = CStr(CSng(FitParameters.FPT.Beta(1)))
 		Else
-			ModelText = CStr(1.0!)
+			ModelText = CStr(FitParameters.FPT.Beta(1))
 		End If
 
 		SecondaryTermText = StringTable.GetString(28070)

@@ -49,13 +49,13 @@ NotInheritable Partial Friend Class ModelFitter2
 			
 			YValues(ObservationIndex) = PreviousY
 			
-			' XValues holds transformed forecast minus transformed actual, the opposite sign of
+			' XValues holds forecast minus actual back on the data's scale, the opposite sign of
 			' the raw residual actual minus forecast.
-			PivotValue = CurveFitRoutines.TransformValue(FitParameters.FPT.YTransNo, TotalBoundary)
+			PivotValue = CurveFitRoutines.Untransform(FitParameters.FPT.YTransNo, TotalBoundary)
 			XValues(ObservationIndex) = -1.7E+308
 			If PivotValue <> -1.7E+308 Then
 				XValues(ObservationIndex) = PivotValue
-				PivotValue = CurveFitRoutines.TransformValue(FitParameters.FPT.YTransNo, XData(ObservationIndex))
+				PivotValue = CurveFitRoutines.Untransform(FitParameters.FPT.YTransNo, XData(ObservationIndex))
 				If PivotValue <> -1.7E+308 Then
 					XValues(ObservationIndex) = XValues(ObservationIndex) - PivotValue
 				Else
@@ -138,7 +138,7 @@ NotInheritable Partial Friend Class ModelFitter2
 		'OBSERVATION FROM A CHAIN RATIO DEVELOPMENT CURVE
 		'FORECAST
 		
-		TempValue = CurveFitRoutines.TransformValue(FitParameters.FPT.YTransNo, XData(ConfigFlag))
+		TempValue = CurveFitRoutines.Untransform(FitParameters.FPT.YTransNo, XData(ConfigFlag))
 		
 		If YObserved(ConfigFlag) <> -1.7E+308 Then
 			' Slot 0 is overwritten with this row's value because the evaluation routines read
@@ -170,9 +170,9 @@ NotInheritable Partial Friend Class ModelFitter2
 				SumWeights = FitParameters.FPT.TV * RelativeChange
 				ErrorAdjust = TotalBoundary + SumWeights
 				LambdaInit = TotalBoundary - SumWeights
-				TotalBoundary = CurveFitRoutines.TransformValue(FitParameters.FPT.YTransNo, TotalBoundary)
-				LambdaInit = CurveFitRoutines.TransformValue(FitParameters.FPT.YTransNo, LambdaInit)
-				ErrorAdjust = CurveFitRoutines.TransformValue(FitParameters.FPT.YTransNo, ErrorAdjust)
+				TotalBoundary = CurveFitRoutines.Untransform(FitParameters.FPT.YTransNo, TotalBoundary)
+				LambdaInit = CurveFitRoutines.Untransform(FitParameters.FPT.YTransNo, LambdaInit)
+				ErrorAdjust = CurveFitRoutines.Untransform(FitParameters.FPT.YTransNo, ErrorAdjust)
 				If TermIndex <> 0 Then
 					LambdaInit = CurveFitRoutines.CorrectBias(FitParameters.FPT.YTransNo, LambdaInit, FitParameters.FPT.Sgm2, FitParameters.FPT.LogSgm2)
 					ErrorAdjust = CurveFitRoutines.CorrectBias(FitParameters.FPT.YTransNo, ErrorAdjust, FitParameters.FPT.Sgm2, FitParameters.FPT.LogSgm2)

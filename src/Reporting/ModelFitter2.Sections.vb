@@ -102,7 +102,7 @@ Partial Friend NotInheritable Class ModelFitter2
                     If JacobianColumn(ParamIndex) > 0 Then
                         ' Beta 2.5 over standard error 0.5 gives a t-value of 5.
                         Pvalue = FitParameters.FPT.Beta(ParamIndex) / JacobianColumn(ParamIndex)
-                        PrValue = 1 - NormalDistribution.Scale(Pvalue, DegreesFree)
+                        PrValue = 2 * (1 - NormalDistribution.Scale(System.Math.Abs(Pvalue), DegreesFree))
                     End If
                 End If
                 ReportPrinter.WriteRow(TermLabels(ParamIndex), 0, FitParameters.FPT.Beta(ParamIndex), OutputMode, JacobianColumn(ParamIndex), OutputMode, Pvalue, OutputMode, PrValue, OutputMode, ScratchObject(1), OutputMode, ScratchObject(2), OutputMode, ReportWriter)

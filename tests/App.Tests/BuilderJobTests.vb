@@ -153,4 +153,41 @@ Public Class BuilderJobTests
         Next
     End Sub
 
+    ''' <summary>The rows of the fits below: y 12 9 10 7 9 6 8 5 (C1) on x 1 to 8 (C2).</summary>
+    Private Shared ReadOnly FallingRows()() As String = ReportRun.Rows({"12", "9", "10", "7", "9", "6", "8", "5"}, {"1", "2", "3", "4", "5", "6", "7", "8"})
+
+    ''' <summary>
+    ''' Ratio of polynomials fit (17) of the falling rows with x above only (x below unchecked), the
+    ''' straight line: least squares A 11.678571, B -0.761905, t of B -3.627164 on 6 df, whose
+    ''' two-sided probability is 0.011002 (the upper tail would be 0.994499; the regularized
+    ''' incomplete beta in plain python).
+    ''' </summary>
+    <Fact>
+    Public Sub RatioOfPolynomialsProbabilityIsTwoSided()
+        Dim report = MultivariateTests.RunFromNavigator(FallingRows, Function(n) n.P_017_CurveFitRPF, 17,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(3).Text = "2"
+                p.Checkbox1(13).CheckState = CheckState.Unchecked
+            End Sub)
+        ReportRun.AssertShows(report, -3.627164, 0.000001)
+        ReportRun.AssertShows(report, 0.011002, 0.000001)
+    End Sub
+
+    ''' <summary>
+    ''' Sum of functions fit (20) of ln y (Y transform 3) on x for the falling rows: ln y = 2.504545
+    ''' - 0.095219 x by least squares, t of the slope -3.537798 on 6 df, two-sided probability
+    ''' 0.012251; the equation starts from that intercept. Row 1 back on the data's scale:
+    ''' prediction exp(2.409326) = 11.126462, 95% limits exp(2.409326 -+ 2.446912 * 0.207609)
+    ''' 6.694755 and 18.491813, residual 0.873538.
+    ''' </summary>
+    <Fact>
+    Public Sub SumOfFunctionsFitOfLogY()
+        Dim report = MultivariateTests.RunWithFields(FallingRows, Function(n) n.P_020_CurveFitSF, 20, 1, "1", 2, "3", 3, "2")
+        For Each value As Double In {-3.537798, 0.012251, 11.126462, 6.694755, 18.491813, 0.873538}
+            ReportRun.AssertShows(report, value, 0.000001)
+        Next
+        Assert.Contains(StringTable.GetString(37189) & "2.504544752", report)
+    End Sub
+
 End Class
