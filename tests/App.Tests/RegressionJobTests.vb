@@ -39,11 +39,12 @@ Public Class RegressionJobTests
     ''' ones): the fitted means are the group means 1.4 and 4, so the log likelihood is
     ''' sum(y ln mu - (y + 1) ln(1 + mu)) = -20.660380, the deviance against the saturated
     ''' -19.166548 is 2.987663, and the standard errors are sqrt(2.4 / 7) = 0.586 and
-    ''' sqrt(2.4 / 7 + 0.25) = 0.770.
+    ''' sqrt(2.4 / 7 + 0.25) = 0.770. An eleventh row of frequency 0 is read and not used: the run
+    ''' summary shows 11 rows read and 10 used.
     ''' </summary>
     <Fact>
     Public Sub GeometricRegressionOfTwoGroups()
-        Dim rows()() As String = {({"0", "0", "1", "1"}), ({"1", "0", "1", "1"}), ({"3", "0", "1", "1"}), ({"1", "0", "1", "1"}), ({"2", "0", "1", "1"}), ({"2", "1", "1", "1"}), ({"5", "1", "1", "1"}), ({"3", "1", "1", "1"}), ({"6", "1", "1", "1"}), ({"4", "1", "1", "1"})}
+        Dim rows()() As String = {({"0", "0", "1", "1"}), ({"1", "0", "1", "1"}), ({"3", "0", "1", "1"}), ({"1", "0", "1", "1"}), ({"2", "0", "1", "1"}), ({"2", "1", "1", "1"}), ({"5", "1", "1", "1"}), ({"3", "1", "1", "1"}), ({"6", "1", "1", "1"}), ({"4", "1", "1", "1"}), ({"7", "1", "1", "0"})}
         Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_384_GeoReg1, 384,
             Sub(p)
                 ClearHidden(p)
@@ -62,6 +63,8 @@ Public Class RegressionJobTests
         ReportRun.AssertShows(report, 2.987663, 0.000001)
         ReportRun.AssertShows(report, 0.585540, 0.0005)
         ReportRun.AssertShows(report, 0.769972, 0.0005)
+        Assert.Contains("Rows read" & StringTable.GetString(327389) & "11", report)
+        Assert.Contains("Rows used" & StringTable.GetString(327389) & "10", report)
     End Sub
 
     ''' <summary>
