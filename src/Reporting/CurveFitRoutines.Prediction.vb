@@ -8,7 +8,8 @@ Partial Module CurveFitRoutines
     ''' The sum of squares of a fit at its current parameters: each row's residual (residuals, the
     ''' report's ComputeResiduals), their count in NumNmObs, their sum of squares in SSError and the
     ''' corrected total of the transformed response in CtotalSS, as the rational fit's EvaluateFit
-    ''' sums them.
+    ''' sums them; for the analysis of variance, the uncorrected total in TotalSS, the mean's sum of
+    ''' squares in MeanSS and the model's about the mean in ModelSS.
     ''' </summary>
     Sub SumResidualSquares(ByRef fit As FitModels.CFitType, ByVal residuals As FitStep)
         Dim sum As Double = 0, squares As Double = 0
@@ -25,6 +26,9 @@ Partial Module CurveFitRoutines
             squares += fit.YTran(fit.Row) * fit.YTran(fit.Row)
         Next fit.Row
         If fit.FPT.NumNmObs > 0 Then fit.FPT.CtotalSS = squares - sum * sum / fit.FPT.NumNmObs
+        fit.TotalSS = squares
+        fit.MeanSS = squares - fit.FPT.CtotalSS
+        fit.ModelSS = fit.FPT.CtotalSS - fit.FPT.SSError
     End Sub
 
     ''' <summary>

@@ -174,8 +174,7 @@ Partial Friend NotInheritable Class FitReportWriter2
 
     ''' <summary>
     ''' Builds the fitted equation as text. R collects the numerator terms and S the denominator
-    ''' terms. When Dbl = 2, Beta(1) is the leading constant and values are shown in single
-    ''' precision.
+    ''' terms. Beta(1) is the leading constant; when Dbl = 2, values are shown in single precision.
     ''' </summary>
     Private Sub BuildEquation(ByRef D As FitModels.CFitType)
         Dim S, R As String
@@ -183,7 +182,7 @@ Partial Friend NotInheritable Class FitReportWriter2
         If D.Dbl = 2 Then
             R = CStr(CSng(D.FPT.Beta(1)))
         Else
-            R = CStr(1.0F)
+            R = CStr(D.FPT.Beta(1))
         End If
         S = StringTable.GetString(28070) : Dim K As Integer = 1
 

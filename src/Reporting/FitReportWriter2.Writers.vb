@@ -189,12 +189,12 @@ Partial Friend NotInheritable Class FitReportWriter2
 
     ''' <summary>
     ''' The percentiles of the response at the x values of the range (Time): the fitted value plus
-    ''' the normal quantile of each percentile (FPT.Z) times the residual SD on the transformed
-    ''' scale, back-transformed.
+    ''' the normal quantile of each percentile (FPT.Z) times the SD that the spread model (initFit,
+    ''' whose FPT the run keeps in fit.FPTs) predicts there, on the transformed scale, back-transformed.
     ''' </summary>
     Private Sub WritePercentileTable(ByRef fit As FitModels.CFitType, ByRef initFit As FitModels.CFitType)
         If fit.ShowPercentiles = 0 OrElse fit.NumPercentiles = 0 OrElse fit.NumTimes = 0 Then Exit Sub
-        Dim predRaw, predTran, stdErr As Double
+        Dim predRaw, predTran, stdErr, sdRaw, sdTran As Double
         Dim row(fit.NumPercentiles + 2) As Object
         ReportSettings.PageLayout.OutputWidth = 3 + fit.NumPercentiles
         StartSection(fit.Mdl, New Double() {0.0#, 0.5, 1.4, 1.4, 1.4, 1.4, 1.4, 1.4, 1.4, 1.4})
@@ -206,14 +206,15 @@ Partial Friend NotInheritable Class FitReportWriter2
         ReportPrinter.ApplyFormatting(_report, 0, 0)
         For i As Integer = 1 To fit.NumTimes
             ComputeFitValues(fit.Time(i), 50, fit, predRaw, predTran, stdErr)
+            ComputeFitValues(fit.Time(i), 50, initFit, sdRaw, sdTran, stdErr)
             ReDim row(fit.NumPercentiles + 2)
             row(1) = ValueFormatter.FormatValue(fit.Time(i), fit.FmtX)
             row(2) = ValueFormatter.FormatValue(predRaw, fit.FmtY)
             For k As Integer = 1 To fit.NumPercentiles
-                If predTran = -1.7E+308 Then
-                    row(k + 2) = ValueFormatter.FormatValue(predTran, fit.FmtY)
+                If predTran = -1.7E+308 OrElse sdTran = -1.7E+308 Then
+                    row(k + 2) = ValueFormatter.FormatValue(-1.7E+308, fit.FmtY)
                 Else
-                    row(k + 2) = ValueFormatter.FormatValue(CurveFitRoutines.InverseTransform(fit.FPT.YTransNo, predTran + fit.FPT.Z(k) * fit.FPT.SdErr), fit.FmtY)
+                    row(k + 2) = ValueFormatter.FormatValue(CurveFitRoutines.InverseTransform(fit.FPT.YTransNo, predTran + fit.FPT.Z(k) * sdTran), fit.FmtY)
                 End If
             Next k
             WriteObjectRow(row)

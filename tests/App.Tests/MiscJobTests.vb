@@ -67,7 +67,12 @@ Public Class MiscJobTests
     ''' Reference intervals (356) of C1 on C2 with the single linear model: the mean by least
     ''' squares, 1.013333 + 2.00303 x (t 6.6318 and 81.3388 on 8 df), and the spread model, the
     ''' absolute residuals times sqrt(pi / 2) on x, 0.1323702 + 0.01786174 x (t 2.0631, 1.7274),
-    ''' worked with numpy. The plots are switched off (a metafile cannot be read back here).
+    ''' worked with numpy. The plots are switched off (a metafile cannot be read back here). The
+    ''' analysis of variance (sums of squares to four decimals, by exact fractions): mean 1447.209,
+    ''' model 1778.20976, model about the mean 331.00076, residual 0.40024, total 1778.61; the
+    ''' high-precision equation starts from the intercept 1.0133333333; the 2.5 and 97.5
+    ''' percentiles at x 2 and 8 are the mean -+ 1.959964 times the spread model there (0.1680937,
+    ''' 0.2752642): 4.689936 5.348852 and 16.498068 17.577084.
     ''' </summary>
     <Fact>
     Public Sub ReferenceIntervalModelsOnX()
@@ -86,11 +91,18 @@ Public Class MiscJobTests
                 p.Combobox1(50).Text = "100"
                 p.Combobox1(51).Text = "0"
                 p.Combobox1(66).Text = "2.5 97.5"
+                p.Combobox1(67).Text = "2 8"
                 p.Combobox1(35).Text = "2.5"
                 p.Combobox1(36).Text = "97.5"
                 For Each box As Integer In {59, 60, 107, 90, 87, 88, 89, 91}
                     p.Checkbox1(box).CheckState = CheckState.Unchecked
                 Next
+                ' The analysis of variance and the high-precision equation; four decimals for the
+                ' sums of squares (the format lists' items are hidden).
+                p.Checkbox1(61).CheckState = CheckState.Checked
+                p.Checkbox1(62).CheckState = CheckState.Checked
+                p.ControlDefs(100).Values(0) = 4
+                p.ControlDefs(104).Values(0) = 4
             End Sub)
         ReportRun.AssertShows(report, 1.013333, 0.000001)
         ReportRun.AssertShows(report, 2.00303, 0.000001)
@@ -98,6 +110,13 @@ Public Class MiscJobTests
         ReportRun.AssertShows(report, 0.1323702, 0.0000001)
         ReportRun.AssertShows(report, 0.01786174, 0.00000001)
         ReportRun.AssertShows(report, 2.0631, 0.0001)
+        For Each value As Double In {1447.209, 1778.2098, 331.0008, 0.4002, 1778.61}
+            ReportRun.AssertShows(report, value, 0.00005)
+        Next
+        ReportRun.AssertShows(report, 1.0133333333, 0.0000000001)
+        For Each value As Double In {4.689936, 5.348852, 16.498068, 17.577084}
+            ReportRun.AssertShows(report, value, 0.000005)
+        Next
     End Sub
 
     ''' <summary>
