@@ -111,6 +111,7 @@ Partial Friend NotInheritable Class PlotBuilder
 
         ReDim rowSizes(_analysisInput.Start)
         plotIn.SPL.NumRows = _analysisInput.Start
+        plotParms.NumRows = _analysisInput.Start
         forestData.NumRows = _analysisInput.Start
         ReDim forestData.RowNo(forestData.NumRows)
         ReDim forestData.RowInd(forestData.NumRows)

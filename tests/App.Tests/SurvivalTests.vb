@@ -90,7 +90,8 @@ Public Class SurvivalTests
     ''' <summary>
     ''' Meta-analysis of hazard ratios (181): log hazard ratios 0.2 (SE 0.1) and 0.5 (SE 0.2)
     ''' pool with weights 100 and 25 to 0.26, SE 0.089443, limits 0.084695 and 0.435305; the
-    ''' heterogeneity Q = 4 + 6.25 - 8.45 = 1.8.
+    ''' heterogeneity Q = 4 + 6.25 - 8.45 = 1.8; the report holds the forest plot's picture (on as
+    ''' the panel starts).
     ''' </summary>
     <Fact>
     Public Sub MetaAnalysisOfHazardRatios()
@@ -108,6 +109,7 @@ Public Class SurvivalTests
         ReportRun.AssertShows(report, 0.084695, 0.000001)
         ReportRun.AssertShows(report, 0.435305, 0.000001)
         ReportRun.AssertShows(report, 1.8, 0.0001)
+        Assert.Contains(ReportSettings.EditorHost.textControl1.Images, Function(picture) picture.FileName.Contains(StringTable.GetString(1127304)))
     End Sub
 
     ''' <summary>
