@@ -96,10 +96,12 @@ Friend NotInheritable Class LayoutBuilder4
 			GoTo WarningPoint
 		End If
 
-		' These method codes steer the value and note selections in the statistics section.
+		' These method codes steer the value and note selections in the statistics section. The
+		' fit computes the proportions' limits by the first, which it reads as ProportionMethod.
 		Stats.ProportionCIMethod = CInt(SheetCells(43).ParagraphValues(0))
 		Stats.RatioCIMethod = CInt(SheetCells(44).ParagraphValues(0))
 		Stats.OddsRatioCIMethod = CInt(SheetCells(45).ParagraphValues(0))
+		Stats.ProportionMethod = Stats.ProportionCIMethod
 
 		' Each flag turns one table on when it is nonzero. The statistics section alone checks
 		' UsePrevalence.
@@ -145,9 +147,16 @@ Friend NotInheritable Class LayoutBuilder4
 		InitRulers()
 		ReportPrinter.ResetDocument(ParagraphFormat)
 		' Runs only after every input check has passed, so it sees validated counts, Alpha and
-		' ZValue. The totals, proportions and limits printed from Stats below are not set anywhere
-		' else in this class.
+		' ZValue. It computes the counts, totals, proportions and limits printed below; the tables
+		' read them under the names handed on after it.
 		OddsRatioCalculator.ComputeLinearFit(Alpha, ZValue, Stats)
+		Stats.TruePositiveCount = Stats.N11 : Stats.FalseNegativeCount = Stats.N12 : Stats.FalsePositiveCount = Stats.N21 : Stats.TrueNegativeCount = Stats.N22
+		Stats.CorrectCount = Stats.DiagTotal : Stats.IncorrectCount = Stats.OffDiagTotal : Stats.YoudenIndex = Stats.RowLimitsSum - 1
+		Stats.Sensitivity = Stats.P11RowLimits : Stats.FalseNegativeRate = Stats.P12RowLimits : Stats.FalsePositiveRate = Stats.P21RowLimits : Stats.Specificity = Stats.P22RowLimits
+		Stats.PositivePredictive = Stats.P11ColLimits : Stats.FalseOmissionRate = Stats.P12ColLimits : Stats.FalseDiscoveryRate = Stats.P21ColLimits : Stats.NegativePredictive = Stats.P22ColLimits
+		Stats.PrevalenceRate = Stats.Row1PropLimits : Stats.Accuracy = Stats.DiagPropLimits : Stats.ErrorRate = Stats.OffDiagPropLimits
+		Stats.RowProp11 = Stats.P11Row : Stats.RowProp12 = Stats.P12Row : Stats.RowProp21 = Stats.P21Row : Stats.RowProp22 = Stats.P22Row : Stats.RowPropTotal1 = Stats.Col1Prop : Stats.RowPropTotal2 = Stats.Col2Prop
+		Stats.ColProp11 = Stats.P11Col : Stats.ColProp12 = Stats.P12Col : Stats.ColProp21 = Stats.P21Col : Stats.ColProp22 = Stats.P22Col : Stats.ColPropRow1 = Stats.Row1Prop : Stats.ColPropRow2 = Stats.Row2Prop
 
 		' Warnings are silenced while the report is written. Every jump to WarningPoint happens
 		' before this point, so that path never has to restore them. ExitPoint restores them on

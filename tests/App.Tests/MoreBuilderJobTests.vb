@@ -32,6 +32,36 @@ Public Class MoreBuilderJobTests
     End Sub
 
     ''' <summary>
+    ''' The same table's statistics (172) by the Wilson score limits (method 1 typed in cell 43) at
+    ''' z 1.959964, with the row and column proportion tables on: sensitivity 40 / 50 = 0.8 (0.6696,
+    ''' 0.8876), specificity 42 / 50 = 0.84 (0.7149, 0.9166), predictive values 40 / 48 = 0.8333
+    ''' (0.7042, 0.9130) and 42 / 52 = 0.8077 (0.6810, 0.8920), accuracy 82 / 100 = 0.82 (0.7333,
+    ''' 0.8830), Youden's index 0.8 + 0.84 - 1 = 0.64; the second row's proportions 8 / 50 and
+    ''' 42 / 50, the first row's column proportions 40 / 48, 10 / 52 and its share 50 / 100.
+    ''' </summary>
+    <Fact>
+    Public Sub DiagnosticTestStatisticsByScoreLimits()
+        Dim report = MultivariateTests.RunFromNavigator({({"x"})}, Function(n) n.P_172_BinDiagSingle1a, 172,
+            Sub(p)
+                p.Textbox1(1).Text = "40"
+                p.Textbox1(3).Text = "10"
+                p.Textbox1(2).Text = "8"
+                p.Textbox1(4).Text = "42"
+                p.Textbox1(43).Text = "1"
+                p.Checkbox1(36).CheckState = CheckState.Checked
+                p.Checkbox1(37).CheckState = CheckState.Checked
+            End Sub)
+        Assert.Contains(PlotJobTests.Line(StringTable.GetString(1006379), "0.8000", "0.6696", "0.8876"), report)
+        Assert.Contains(PlotJobTests.Line(StringTable.GetString(1006437), "0.8400", "0.7149", "0.9166"), report)
+        Assert.Contains(PlotJobTests.Line(StringTable.GetString(1006689), "0.8333", "0.7042", "0.9130"), report)
+        Assert.Contains(PlotJobTests.Line(StringTable.GetString(1006843), "0.8077", "0.6810", "0.8920"), report)
+        Assert.Contains(PlotJobTests.Line(StringTable.GetString(1007142), "0.8200", "0.7333", "0.8830"), report)
+        Assert.Contains(PlotJobTests.Line(StringTable.GetString(1006495), "0.6400"), report)
+        Assert.Contains(PlotJobTests.Line(StringTable.GetString(1006200), "0.1600", "0.8400", "1.0000"), report)
+        Assert.Contains(PlotJobTests.Line(StringTable.GetString(1006183), "0.8333", "0.1923", "0.5000"), report)
+    End Sub
+
+    ''' <summary>
     ''' Two diagnostic tests on the same subjects (174), pairs 30 both positive, 10 and 5
     ''' discordant, 55 both negative: positive shares 0.40 and 0.35, their difference 0.05 with
     ''' Wald limits 0.05 -/+ 1.95996 sqrt(15 - 5^2 / 100) / 100 = -0.0253 and 0.1253, the ratio
