@@ -252,6 +252,7 @@ Module ScatterPlotReport2
 				.Calibration.ColTotal1 = .Calibration.CellA + .Calibration.CellC
 				.Calibration.ColTotal2 = .Calibration.CellB + .Calibration.CellD
 				.Calibration.Count = .Calibration.CellA + .Calibration.CellB + .Calibration.CellC + .Calibration.CellD
+				.Calibration.Count1 = .Calibration.RowTotal1 : .Calibration.Count2 = .Calibration.Count : .Calibration.Count3 = .Calibration.ColTotal1 : .Calibration.Count4 = .Calibration.Count
 				If .Calibration.RowTotal1 > 0.0 Then
 					.Calibration.Proportion1 = .Calibration.RowTotal1 / .Calibration.Count
 				Else
@@ -319,6 +320,7 @@ Module ScatterPlotReport2
 				.Calibration.ColTotal1 = .Calibration.CellA + .Calibration.CellC
 				.Calibration.ColTotal2 = .Calibration.CellB + .Calibration.CellD
 				.Calibration.Count = .Calibration.RowTotal1 + .Calibration.RowTotal2
+				.Calibration.FirstLow = .Calibration.CellA : .Calibration.FirstHigh = .Calibration.RowTotal1 : .Calibration.SecondLow = .Calibration.CellC : .Calibration.SecondHigh = .Calibration.RowTotal2
 				If .Calibration.RowTotal1 > 0.0 Then
 					.Calibration.Proportion1 = .Calibration.CellA / .Calibration.RowTotal1
 				Else
