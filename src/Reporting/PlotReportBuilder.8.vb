@@ -98,6 +98,7 @@ Partial Friend NotInheritable Class PlotReportBuilder
 
 		ReDim errorKey(_dataSet.Start)
 		plotIn.SPL.NumRows = _dataSet.Start
+		spInParms.NumRows = _dataSet.Start
 		fData.NumRows = _dataSet.Start
 		ReDim fData.RowNo(fData.NumRows)
 		ReDim fData.RowInd(fData.NumRows)

@@ -100,6 +100,7 @@ Namespace Reporting
 
             ' All arrays below are sized Start + 1 and used from index 1. Index 0 stays empty.
             _PIN.SPL.NumRows = SessionConfig.Start
+            _InParms.NumRows = SessionConfig.Start
             _DF.NumRows = SessionConfig.Start
             ReDim _DF.RowNo(_DF.NumRows)
             ReDim _DF.RowInd(_DF.NumRows)
