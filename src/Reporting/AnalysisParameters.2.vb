@@ -57,15 +57,15 @@ Namespace Reporting
 
       Mode = 0
 
-      ' Only 0 and 1 are handled. Any other value leaves Decimals and AbsoluteValue as they were,
+      ' Only 0 and 1 are handled. Any other value leaves Mode and AbsoluteValue as they were,
       ' and value 1 makes AbsoluteValue negative.
       Select Case Rows(2).Values(0)
         Case 0
-          Decimals = 2
+          Mode = 2
           AbsoluteValue = System.Math.Abs(MathHelper.ReadDouble(Rows(69).Values(0)))
 
         Case 1
-          Decimals = 1
+          Mode = 1
           AbsoluteValue = -System.Math.Abs(MathHelper.ReadDouble(Rows(69).Values(0)))
       End Select
 

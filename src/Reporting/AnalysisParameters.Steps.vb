@@ -6,7 +6,7 @@ Namespace Reporting
             ReportPrinter.SetStandardRulers(Rulers, 12)
             HypothesisTests.WriteTwoSampleReport(Labels(1), DataSourceName, Description, MeanKind, AlternativeMeanKind,
                 _ttest, EqualVariance, MannWhitney, NormTestOne, NormTestTwo, Sigma, Beta, Alpha, Gamma,
-                TitleText, FooterText, PageIndex, Headings, ListIndex, Labels, Rulers, SectionLists, HeData)
+                TitleText, FooterText, PageIndex, Headings, ListIndex, Labels, Rulers, SectionLists, HeData, Mode)
         End Sub
 
     End Class

@@ -66,8 +66,8 @@ Partial Friend NotInheritable Class BoxPlotReport
         Select Case _cells(2).ParagraphValues(0)
             ' A selector of 0 makes the limit negative and 1 makes it positive; any other value
             ' leaves both fields unchanged.
-            Case 0 : _reportKind = 2 : _lowerLimit = -Math.Abs(MathHelper.ReadDouble(_cells(69).ParagraphValues(0)))
-            Case 1 : _reportKind = 1 : _lowerLimit = Math.Abs(MathHelper.ReadDouble(_cells(69).ParagraphValues(0)))
+            Case 0 : _phase = 2 : _lowerLimit = -Math.Abs(MathHelper.ReadDouble(_cells(69).ParagraphValues(0)))
+            Case 1 : _phase = 1 : _lowerLimit = Math.Abs(MathHelper.ReadDouble(_cells(69).ParagraphValues(0)))
         End Select
 
         _endColumn = CInt(_cells(129).ParagraphValues(0))

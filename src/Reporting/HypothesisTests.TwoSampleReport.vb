@@ -9,6 +9,8 @@ Partial Module HypothesisTests
     ''' of the difference (ComputeTTest2TwoMeans), the Brown-Forsythe variance test, the
     ''' Mann-Whitney test, each group's normality tests (Shapiro-Wilk W and its probability from
     ''' Sampler.ComputeWilkProb, skewness, kurtosis, omnibus), then the plots the comparison drew.
+    ''' The tests' probability is that of the side tested (ComputeTTest2TwoMeans's test type: 0
+    ''' both, 1 lower, 2 upper).
     ''' </summary>
     Sub WriteTwoSampleReport(ByVal title As String, ByVal name1 As String, ByVal name2 As String,
             ByRef first As Boundaries.MeanType, ByRef second As Boundaries.MeanType,
@@ -19,7 +21,7 @@ Partial Module HypothesisTests
             ByVal valueFormat As String, ByVal probFormat As String,
             ByRef plotCount As Integer, ByRef plotNames() As String, ByRef sectionCount As Integer,
             ByRef labels() As String, ByRef rulers() As ReportTypes.RulerType,
-            ByRef sections() As ReportTypes.SectionListType, ByRef he As ReportTypes.HeType)
+            ByRef sections() As ReportTypes.SectionListType, ByRef he As ReportTypes.HeType, Optional ByVal side As Integer = 0)
 
         ReportSettings.PageLayout.OutputWidth = 7
         he.Ptt.Title = title
@@ -40,9 +42,9 @@ Partial Module HypothesisTests
         ReportPrinter.ApplyFormatting(he, 1, 1)
         ReportPrinter.WriteRow("", 0, "Diff", 0, "Std Err", 0, "T", 0, "DF", 0, "Prob", 0, "LCL / UCL", 0, he)
         ReportPrinter.ApplyFormatting(he, 0, 0)
-        WriteTestRow("T (equal variances)", ttest.Equal, valueFormat, probFormat, he)
-        WriteTestRow("T (unequal variances)", ttest.Unequal, valueFormat, probFormat, he)
-        WriteTestRow("Z", ttest.Z, valueFormat, probFormat, he)
+        WriteTestRow("T (equal variances)", ttest.Equal, valueFormat, probFormat, he, side)
+        WriteTestRow("T (unequal variances)", ttest.Unequal, valueFormat, probFormat, he, side)
+        WriteTestRow("Z", ttest.Z, valueFormat, probFormat, he, side)
         ReportPrinter.WriteBlankLine(he)
 
         ReportPrinter.WriteCells("Brown-Forsythe F", 0, ValueFormatter.FormatValue(variance.FRatio, valueFormat), 0,
@@ -79,11 +81,11 @@ Partial Module HypothesisTests
             ValueFormatter.FormatValue(group.LCL, valueFormat), 0, ValueFormatter.FormatValue(group.UCL, valueFormat), 0, he)
     End Sub
 
-    ''' <summary>One row of the t test table: difference, its standard error, T, DF, probability and limits.</summary>
-    Private Sub WriteTestRow(ByVal name As String, ByRef test As Boundaries.Ttest1Type, ByVal valueFormat As String, ByVal probFormat As String, ByRef he As ReportTypes.HeType)
+    ''' <summary>One row of the t test table: difference, its standard error, T, DF, probability of the side and limits.</summary>
+    Private Sub WriteTestRow(ByVal name As String, ByRef test As Boundaries.Ttest1Type, ByVal valueFormat As String, ByVal probFormat As String, ByRef he As ReportTypes.HeType, Optional ByVal side As Integer = 0)
         ReportPrinter.WriteRow(name, 0, ValueFormatter.FormatValue(test.Diff, valueFormat), 0,
             ValueFormatter.FormatValue(test.SE, valueFormat), 0, ValueFormatter.FormatValue(test.TValue, valueFormat), 0,
-            ValueFormatter.FormatValue(test.df, valueFormat), 0, ValueFormatter.FormatValue(test.TprobBoth, probFormat), 0,
+            ValueFormatter.FormatValue(test.df, valueFormat), 0, ValueFormatter.FormatValue(If(side = 1, test.TprobLower, If(side = 2, test.TprobUpper, test.TprobBoth)), probFormat), 0,
             ValueFormatter.FormatValue(test.LCL, valueFormat) & " / " & ValueFormatter.FormatValue(test.UCL, valueFormat), 0, he)
     End Sub
 

@@ -15,9 +15,10 @@ Public Class MethodComparisonJobTests
     End Sub
 
     ''' <summary>
-    ''' Two-sample t test (316) of C1 against C2: means 11.92 and 12.05, pooled t -0.0946945 on 18
-    ''' df (p 0.9256037), 95% limits of the difference -0.13 -/+ 2.884221, Welch df 17.932728, worked
-    ''' with scipy.
+    ''' Two-sample t test (316) of C1 against C2, the margin (0) above zero, so tested on the lower
+    ''' side: means 11.92 and 12.05, pooled t -0.0946945 on 18 df, lower probability 0.4628018
+    ''' (two-sided 0.9256037), one-sided 95% limits of the difference -0.13 -/+ 1.734064 *
+    ''' 1.372836 = -2.510584 and 2.250584, Welch df 17.932728.
     ''' </summary>
     <Fact>
     Public Sub TwoSampleTTestOfTwoColumns()
@@ -25,12 +26,13 @@ Public Class MethodComparisonJobTests
         Dim report = MultivariateTests.RunFromNavigator(Pairs, Function(n) n.P_316_TTest2NI, 316,
             Sub(p)
                 p.Checkbox1(122).CheckState = CheckState.Checked
+                p.Checkbox1(2).CheckState = CheckState.Checked
                 p.Textbox1(123).Text = "1"
                 p.Textbox1(124).Text = "2"
             End Sub)
         ReportRun.AssertShows(report, -0.0946945, 0.0000001)
-        ReportRun.AssertShows(report, 0.9256037, 0.0000001)
-        ReportRun.AssertShows(report, -3.014221, 0.000001)
+        ReportRun.AssertShows(report, 0.4628018, 0.0000001)
+        ReportRun.AssertShows(report, -2.510584, 0.000001)
         ReportRun.AssertShows(report, 17.932728, 0.000001)
     End Sub
 
