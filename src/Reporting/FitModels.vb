@@ -324,7 +324,6 @@ Partial Module FitModels
         Dim Total As Metrics
         Dim Values() As Metrics
         Dim VarName As String
-        Dim VSpace() As Metrics
     End Structure
 
     ''' <summary>

@@ -46,34 +46,34 @@ Private Sub BuildScatterPlot()
     InDat.NumRows = 4
 
     ' There are four fixed points, one per column and factor pair. X is the factor position (1 or
-    ' 2) and Y the matching VSpace value.
+    ' 2) and Y the matching mean.
     ReDim ArrPt(InDat.NumRows)
     ArrPt(1).Text = ColumnWriter.FormatFactor(_factors(1), _variableLabels, 0)
     ArrPt(1).W = 1
     ArrPt(1).F = 1
     ArrPt(1).X = 1
-    ArrPt(1).Y = _columns(1).VSpace(1).Value
+    ArrPt(1).Y = _columns(1).Values(1).Mean
     ArrPt(1).Group = 1
 
     ArrPt(2).Text = ColumnWriter.FormatFactor(_factors(2), _variableLabels, 0)
     ArrPt(2).W = 1
     ArrPt(2).F = 1
     ArrPt(2).X = 2
-    ArrPt(2).Y = _columns(1).VSpace(2).Value
+    ArrPt(2).Y = _columns(1).Values(2).Mean
     ArrPt(2).Group = 2
 
     ArrPt(3).Text = ColumnWriter.FormatFactor(_factors(1), _variableLabels, 0)
     ArrPt(3).W = 1
     ArrPt(3).F = 1
     ArrPt(3).X = 1
-    ArrPt(3).Y = _columns(2).VSpace(1).Value
+    ArrPt(3).Y = _columns(2).Values(1).Mean
     ArrPt(3).Group = 2
 
     ArrPt(4).Text = ColumnWriter.FormatFactor(_factors(2), _variableLabels, 0)
     ArrPt(4).W = 1
     ArrPt(4).F = 1
     ArrPt(4).X = 2
-    ArrPt(4).Y = _columns(2).VSpace(2).Value
+    ArrPt(4).Y = _columns(2).Values(2).Mean
     ArrPt(4).Group = 1
 
     'Do plot section

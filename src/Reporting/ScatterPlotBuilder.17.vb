@@ -244,6 +244,8 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
             ProgressReporter.DoEvents2()
             NonparametricTests.Release(MinCount, Temp, Attrib, ShapiroResult)
             NonparametricTests.Release(MaxCount, NotTemp, NotAttrib, KolmogorovResult)
+            Call ArraySorter.Sort(MinCount, ForecastValues)
+            Call ArraySorter.Sort(MaxCount, ResidualValues)
             Sampler.ComputeWilkProb(MinCount, ForecastValues, Rate, Shift, ReturnCode)
             Sampler.ComputeWilkProb(MaxCount, ResidualValues, Scale, Bias, ReturnCode)
         End If

@@ -54,6 +54,31 @@ Public Class CrossOverCoxTests
     End Sub
 
     ''' <summary>
+    ''' The means plot of the cross-over (145), on as the panel starts, draws the period means of
+    ''' each sequence (10.5 and 13.5; 14.5 and 12) into the report: one picture (blank under Mono).
+    ''' </summary>
+    <Fact>
+    Public Sub CrossOverMeansPlot()
+        RunCrossOver(Function(n) n.P_145_CrossOver, 145, {16}, Sub(p) p.Textbox1(69).Text = "0")
+        Assert.Single(ReportSettings.EditorHost.textControl1.Images)
+    End Sub
+
+    ''' <summary>
+    ''' Shapiro-Wilk W of each sequence's period differences, sorted: -4 -4 -3 -1 (sum of squares 6)
+    ''' and 1 1 4 4 (9). Royston's coefficients for n = 4 are 0.687264 and 0.166336, so W =
+    ''' (3 * 0.687264 + 0.166336)^2 / 6 = 0.827427 and (3 * (0.687264 + 0.166336))^2 / 9 = 0.728634,
+    ''' probabilities 0.161191 and 0.023857.
+    ''' </summary>
+    <Fact>
+    Public Sub CrossOverShapiroWilkOfTheDifferences()
+        Dim report = RunCrossOver(Function(n) n.P_145_CrossOver, 145, {164}, Sub(p) p.Textbox1(69).Text = "0")
+        ReportRun.AssertShows(report, 0.827427, 0.000001)
+        ReportRun.AssertShows(report, 0.728634, 0.000001)
+        ReportRun.AssertShows(report, 0.161191, 0.000001)
+        ReportRun.AssertShows(report, 0.023857, 0.000001)
+    End Sub
+
+    ''' <summary>
     ''' Non-inferiority (415) and superiority (416) with margin 1, higher better (list 145 at 0):
     ''' the difference 2.75 is tested against -1 and +1, t = 3.75 / 0.559017 = 6.708204 and
     ''' 1.25 / 0.559017 = 3.130495 on 6 df, upper p 0.0002665 and 0.0101559.
