@@ -104,9 +104,11 @@ Module BrentSolver
 
     ''' <summary>
     ''' The function a root is sought for, by its code. 12: a limit of a difference of two
-    ''' proportions at critical value |x| less a bound; parameters(1 to 4) are the cells,
-    ''' parameters(5) the bound, parameters(6) 1 for the lower limit and 0 for the upper,
-    ''' parameters(7) the method of ErrorMetrics.ComputeBounds. Another code has no function (NaN).
+    ''' proportions at critical value |x| less a bound, the lower limit below x = 0 and the upper
+    ''' above it (parameters(6) 1), or the reverse (0), so that it passes through the estimate at
+    ''' 0 and crosses a bound on either side of it; parameters(1 to 4) are the cells,
+    ''' parameters(5) the bound, parameters(7) the method of ErrorMetrics.ComputeBounds. Another
+    ''' code has no function (NaN).
     ''' </summary>
     Private Function RootFunction(ByVal code As Integer, ByVal x As Double, ByVal parameters() As Double) As Double
         Select Case code
@@ -114,7 +116,7 @@ Module BrentSolver
                 Dim limits As ConfidenceLimits.ConLimType
                 ErrorMetrics.ComputeBounds(CInt(parameters(7)), parameters(1), parameters(2), parameters(3), parameters(4), x, limits)
                 If limits.Value = -1.7E+308 Then Return Double.NaN
-                Return If(parameters(6) = 1, limits.Lower, limits.Upper) - parameters(5)
+                Return If((parameters(6) = 1) = (x < 0), limits.Lower, limits.Upper) - parameters(5)
         End Select
         Return Double.NaN
     End Function

@@ -81,6 +81,18 @@ Public Class AgreementProcedureTests
         ReportRun.AssertShows(report, 0.030936, 0.0000005)
     End Sub
 
+    ''' <summary>The binary diagnostic test of two samples (173) on the counts typed, Wald differences, six decimals.</summary>
+    Private Shared Function RunTwoSampleDiagnostic(ParamArray counts() As String) As String
+        Return MultivariateTests.RunFromNavigator({}, Function(n) n.P_173_BinDiag2Sam1a, 173,
+            Sub(p)
+                For k As Integer = 1 To 8
+                    p.Textbox1(k).Text = counts(k - 1)
+                Next
+                p.Textbox1(11).Text = "0"
+                p.Textbox1(12).Text = "6"
+            End Sub)
+    End Function
+
     ''' <summary>
     ''' Two samples (45 5 8 42) and (40 10 6 44): sensitivity 0.9 with score limits 0.786398 and
     ''' 0.956524; Wald difference of sensitivities 0.1, SE 0.070711: its lower limit reaches -0.1 at z
@@ -89,20 +101,25 @@ Public Class AgreementProcedureTests
     ''' </summary>
     <Fact>
     Public Sub BinaryDiagnosticTestOfTwoSamples()
-        Dim report = MultivariateTests.RunFromNavigator({}, Function(n) n.P_173_BinDiag2Sam1a, 173,
-            Sub(p)
-                Dim counts() As String = {"45", "5", "8", "42", "40", "10", "6", "44"}
-                For k As Integer = 1 To 8
-                    p.Textbox1(k).Text = counts(k - 1)
-                Next
-                p.Textbox1(11).Text = "0"
-                p.Textbox1(12).Text = "6"
-            End Sub)
+        Dim report = RunTwoSampleDiagnostic("45", "5", "8", "42", "40", "10", "6", "44")
         ReportRun.AssertShows(report, 0.786398, 0.0000005)
         ReportRun.AssertShows(report, 0.956524, 0.0000005)
         ReportRun.AssertShows(report, 0.002339, 0.000001)
         ReportRun.AssertShows(report, 0.193238, 0.000001)
         ReportRun.AssertShows(report, 0.021654, 0.000001)
+    End Sub
+
+    ''' <summary>
+    ''' The margin 0.1 tested on either side of the Wald estimate (counts 4 6 2 8 and 3 7 4 6): the
+    ''' sensitivities' difference 0.4 - 0.3 equals the upper bound, so its upper probability is
+    ''' Phi(0) = 0.5; the specificities' 0.8 - 0.6 = 0.2, SE sqrt(0.016 + 0.024) = 0.2, lies above
+    ''' it: Phi((0.2 - 0.1) / 0.2) = 0.691462.
+    ''' </summary>
+    <Fact>
+    Public Sub BinaryDiagnosticUpperProbabilityWithTheMarginAtOrBelowTheEstimate()
+        Dim report = RunTwoSampleDiagnostic("4", "6", "2", "8", "3", "7", "4", "6")
+        ReportRun.AssertShows(report, 0.5, 0.000001)
+        ReportRun.AssertShows(report, 0.691462, 0.000001)
     End Sub
 
     ''' <summary>
