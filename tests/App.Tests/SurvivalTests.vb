@@ -90,7 +90,8 @@ Public Class SurvivalTests
     ''' <summary>
     ''' Meta-analysis of hazard ratios (181): log hazard ratios 0.2 (SE 0.1) and 0.5 (SE 0.2)
     ''' pool with weights 100 and 25 to 0.26, SE 0.089443, limits 0.084695 and 0.435305; the
-    ''' heterogeneity Q = 4 + 6.25 - 8.45 = 1.8.
+    ''' heterogeneity Q = 4 + 6.25 - 8.45 = 1.8; the report holds the forest plot's picture (on as
+    ''' the panel starts).
     ''' </summary>
     <Fact>
     Public Sub MetaAnalysisOfHazardRatios()
@@ -108,6 +109,7 @@ Public Class SurvivalTests
         ReportRun.AssertShows(report, 0.084695, 0.000001)
         ReportRun.AssertShows(report, 0.435305, 0.000001)
         ReportRun.AssertShows(report, 1.8, 0.0001)
+        Assert.Contains(ReportSettings.EditorHost.textControl1.Images, Function(picture) picture.FileName.Contains(StringTable.GetString(1127304)))
     End Sub
 
     ''' <summary>
@@ -194,12 +196,7 @@ Public Class SurvivalTests
     <Fact>
     Public Sub AreaUnderTheCurve()
         Dim rows()() As String = {({"6", "3", "A"}), ({"0", "0", "A"}), ({"1", "0", "B"}), ({"4", "1", "A"}), ({"3", "2", "B"}), ({"2", "4", "A"}), ({"1", "4", "B"})}
-        ' Its menu item is on the procedure windows' menu: the correlation window's, opened first.
-        Dim report = MultivariateTests.RunFromNavigator(rows,
-            Function(n)
-                n.P_056_CorrMat_1.PerformClick()
-                Return ReportSettings.PanelForms(56).P_106_AUC_1
-            End Function, 106,
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.AucMenuItem, 106,
             Sub(p)
                 p.Textbox1(1).Text = "1"
                 p.Textbox1(2).Text = "2"
