@@ -1850,26 +1850,31 @@ Partial Public NotInheritable Class PanelFrm
         '
         Me.Menu_Window_OutputSaved1.Name = "Menu_Window_OutputSaved1"
         Me.Menu_Window_OutputSaved1.Text = "Output Saved1"
+        Me.Menu_Window_OutputSaved1.Visible = False
         '
         'Menu_Window_OutputSaved2
         '
         Me.Menu_Window_OutputSaved2.Name = "Menu_Window_OutputSaved2"
         Me.Menu_Window_OutputSaved2.Text = "Output Saved2"
+        Me.Menu_Window_OutputSaved2.Visible = False
         '
         'Menu_Window_OutputSaved3
         '
         Me.Menu_Window_OutputSaved3.Name = "Menu_Window_OutputSaved3"
         Me.Menu_Window_OutputSaved3.Text = "Output Saved3"
+        Me.Menu_Window_OutputSaved3.Visible = False
         '
         'Menu_Window_OutputSaved4
         '
         Me.Menu_Window_OutputSaved4.Name = "Menu_Window_OutputSaved4"
         Me.Menu_Window_OutputSaved4.Text = "Output Saved4"
+        Me.Menu_Window_OutputSaved4.Visible = False
         '
         'Menu_Window_OutputSaved5
         '
         Me.Menu_Window_OutputSaved5.Name = "Menu_Window_OutputSaved5"
         Me.Menu_Window_OutputSaved5.Text = "Output Saved5"
+        Me.Menu_Window_OutputSaved5.Visible = False
         '
         'ToolStripSeparator54
         '
@@ -4000,7 +4005,7 @@ Partial Public NotInheritable Class PanelFrm
         '
         'AucItem
         '
-        Me.AucItem.Name = "AucItem"
+        Me.AucItem.Name = "P_106_AucItem"
         Me.AucItem.Text = "Auc"
         '
         'P_261_Circular_1
@@ -4010,7 +4015,7 @@ Partial Public NotInheritable Class PanelFrm
         '
         'ToleranceIntervalItem
         '
-        Me.ToleranceIntervalItem.Name = "ToleranceIntervalItem"
+        Me.ToleranceIntervalItem.Name = "P_186_ToleranceIntervalItem"
         Me.ToleranceIntervalItem.Text = "Tolerance Interval"
         '
         'ToolStripSeparator69
@@ -4096,7 +4101,7 @@ Partial Public NotInheritable Class PanelFrm
         '
         'DoeTwoLevelDesignItem
         '
-        Me.DoeTwoLevelDesignItem.Name = "DoeTwoLevelDesignItem"
+        Me.DoeTwoLevelDesignItem.Name = "P_027_DoeTwoLevelDesignItem"
         Me.DoeTwoLevelDesignItem.Text = "Doe Two Level Design"
         '
         'P_028_RSReg_1
@@ -5858,7 +5863,7 @@ Partial Public NotInheritable Class PanelFrm
         '
         'TolIntAltItem
         '
-        Me.TolIntAltItem.Name = "TolIntAltItem"
+        Me.TolIntAltItem.Name = "P_186_TolIntAltItem"
         Me.TolIntAltItem.Text = "Tol Int Alt"
         '
         'ToolStripSeparator128
@@ -6101,7 +6106,7 @@ Partial Public NotInheritable Class PanelFrm
         '
         'ToleranceIntervalMenuItem3
         '
-        Me.ToleranceIntervalMenuItem3.Name = "ToleranceIntervalMenuItem3"
+        Me.ToleranceIntervalMenuItem3.Name = "P_186_ToleranceIntervalMenuItem3"
         Me.ToleranceIntervalMenuItem3.Text = "Tolerance Interval3"
         '
         'ToolStripSeparator129
@@ -6566,17 +6571,17 @@ Partial Public NotInheritable Class PanelFrm
         '
         'CorrespondenceAnalysisItem
         '
-        Me.CorrespondenceAnalysisItem.Name = "CorrespondenceAnalysisItem"
+        Me.CorrespondenceAnalysisItem.Name = "P_045_CorrespondenceAnalysisItem"
         Me.CorrespondenceAnalysisItem.Text = "Correspondence Analysis"
         '
         'menuLogLin1b
         '
-        Me.menuLogLin1b.Name = "menuLogLin1b"
+        Me.menuLogLin1b.Name = "P_003_menuLogLin1b"
         Me.menuLogLin1b.Text = "Log Lin1b"
         '
         'MultidimensionalScalingItem
         '
-        Me.MultidimensionalScalingItem.Name = "MultidimensionalScalingItem"
+        Me.MultidimensionalScalingItem.Name = "P_052_MultidimensionalScalingItem"
         Me.MultidimensionalScalingItem.Text = "Multidimensional Scaling"
         '
         'separatorToolStripMenuItem21b
@@ -6591,12 +6596,12 @@ Partial Public NotInheritable Class PanelFrm
         '
         'menuNDAnova1e
         '
-        Me.menuNDAnova1e.Name = "menuNDAnova1e"
+        Me.menuNDAnova1e.Name = "P_262_menuNDAnova1e"
         Me.menuNDAnova1e.Text = "ND Anova1e"
         '
         'menuNDReg1b
         '
-        Me.menuNDReg1b.Name = "menuNDReg1b"
+        Me.menuNDReg1b.Name = "P_263_menuNDReg1b"
         Me.menuNDReg1b.Text = "ND Reg1b"
         '
         'menuAnalysisNonparametrics
@@ -6837,7 +6842,7 @@ Partial Public NotInheritable Class PanelFrm
         '
         'menuBlandAltman82
         '
-        Me.menuBlandAltman82.Name = "menuBlandAltman82"
+        Me.menuBlandAltman82.Name = "P_307_menuBlandAltman82"
         Me.menuBlandAltman82.Text = "Bland Altman82"
         '
         'separatorToolStripMenuItem20
@@ -6846,7 +6851,7 @@ Partial Public NotInheritable Class PanelFrm
         '
         'Doe2ldItem
         '
-        Me.Doe2ldItem.Name = "Doe2ldItem"
+        Me.Doe2ldItem.Name = "P_027_Doe2ldItem"
         Me.Doe2ldItem.Text = "Doe2ld"
         '
         'menuAnalysisTwoWayTables
@@ -6857,7 +6862,7 @@ Partial Public NotInheritable Class PanelFrm
         '
         'menuCrossTabs1b
         '
-        Me.menuCrossTabs1b.Name = "menuCrossTabs1b"
+        Me.menuCrossTabs1b.Name = "P_164_menuCrossTabs1b"
         Me.menuCrossTabs1b.Text = "Cross Tabs1b"
         '
         'P_166_FreqTables_3
@@ -6871,17 +6876,17 @@ Partial Public NotInheritable Class PanelFrm
         '
         'menuCochQ1d
         '
-        Me.menuCochQ1d.Name = "menuCochQ1d"
+        Me.menuCochQ1d.Name = "P_305_menuCochQ1d"
         Me.menuCochQ1d.Text = "Coch Q1d"
         '
         'menuLogLin1e
         '
-        Me.menuLogLin1e.Name = "menuLogLin1e"
+        Me.menuLogLin1e.Name = "P_003_menuLogLin1e"
         Me.menuLogLin1e.Text = "Log Lin1e"
         '
         'menuManHan1b
         '
-        Me.menuManHan1b.Name = "menuManHan1b"
+        Me.menuManHan1b.Name = "P_070_menuManHan1b"
         Me.menuManHan1b.Text = "Man Han1b"
         '
         'separatorToolStripMenuItem79b
@@ -6911,7 +6916,7 @@ Partial Public NotInheritable Class PanelFrm
         '
         'menuHCluster2
         '
-        Me.menuHCluster2.Name = "menuHCluster2"
+        Me.menuHCluster2.Name = "P_006_menuHCluster2"
         Me.menuHCluster2.Text = "H Cluster2"
         '
         'menuClustHeapMap2
@@ -7141,6 +7146,8 @@ Partial Public NotInheritable Class PanelFrm
         Me.MainSplitter.Dock = System.Windows.Forms.DockStyle.Fill
         Me.MainSplitter.Name = "MainSplitter"
         Me.MainSplitter.Panel1.Controls.Add(Me.SplitContainerA)
+        ' The bar over the header holds the button that collapses the header and brings it back.
+        Me.MainSplitter.Panel1.Controls.Add(Me.PanelCurvedD)
         Me.MainSplitter.Panel2.Controls.Add(Me.MainPanel2)
         '
         'RecentButton
@@ -7187,9 +7194,9 @@ Partial Public NotInheritable Class PanelFrm
         '
         'ButtonA
         '
-        Me.ButtonA.Location = New System.Drawing.Point(380, 2)
-        Me.ButtonA.Size = New System.Drawing.Size(90, 28)
+        Me.ButtonA.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ButtonA.Name = "ButtonA"
+        Me.ButtonA.Text = "Header"
         '
         'ButtonOrangeA
         '
@@ -7430,9 +7437,9 @@ Partial Public NotInheritable Class PanelFrm
         '
         'PanelCurvedD
         '
-        Me.PanelCurvedD.Location = New System.Drawing.Point(4192, 2)
-        Me.PanelCurvedD.Size = New System.Drawing.Size(100, 28)
+        Me.PanelCurvedD.Dock = System.Windows.Forms.DockStyle.Top
         Me.PanelCurvedD.Name = "PanelCurvedD"
+        Me.PanelCurvedD.Controls.Add(Me.ButtonA)
         '
         'PanelD
         '
