@@ -425,6 +425,8 @@ Partial Friend NotInheritable Class FitReportWriter2
                 initFits(best).MdlHP = initFits(best).Mdl
                 initFits(best).Dbl = 2
                 BuildEquation(initFits(best))
+                If fits(best).FPT.CtotalSS > 0 Then fits(best).R2 = 1 - fits(best).FPT.SSError / fits(best).FPT.CtotalSS
+                If initFits(best).FPT.CtotalSS > 0 Then initFits(best).R2 = 1 - initFits(best).FPT.SSError / initFits(best).FPT.CtotalSS
 
         End Select
         'Comparison of the best model with the initial model

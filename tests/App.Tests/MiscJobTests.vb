@@ -72,7 +72,8 @@ Public Class MiscJobTests
     ''' model 1778.20976, model about the mean 331.00076, residual 0.40024, total 1778.61; the
     ''' high-precision equation starts from the intercept 1.0133333333; the 2.5 and 97.5
     ''' percentiles at x 2 and 8 are the mean -+ 1.959964 times the spread model there (0.1680937,
-    ''' 0.2752642): 4.689936 5.348852 and 16.498068 17.577084.
+    ''' 0.2752642): 4.689936 5.348852 and 16.498068 17.577084. R-squared of the mean model 0.99879227,
+    ''' of the spread model 0.27165655.
     ''' </summary>
     <Fact>
     Public Sub ReferenceIntervalModelsOnX()
@@ -114,6 +115,8 @@ Public Class MiscJobTests
             ReportRun.AssertShows(report, value, 0.00005)
         Next
         ReportRun.AssertShows(report, 1.0133333333, 0.0000000001)
+        ReportRun.AssertShows(report, 0.99879227, 0.000000005)
+        ReportRun.AssertShows(report, 0.27165655, 0.000000005)
         For Each value As Double In {4.689936, 5.348852, 16.498068, 17.577084}
             ReportRun.AssertShows(report, value, 0.000005)
         Next
