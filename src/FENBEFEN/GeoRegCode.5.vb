@@ -36,6 +36,7 @@ Partial Public NotInheritable Class GeoRegCode
 			If Len(RSum.FormError) > 0 Then Exit Sub
 			RSum.Iterations = CurSubModel.Iterations
 			RSum.LogLike = CurSubModel.LogLike
+			If RSum.LogLike0 < RSum.LogLike Then CurSubModel.R2 = Abs(RSum.LogLike0 - RSum.LogLike) / Abs(RSum.LogLikeMax - RSum.LogLike0)
 			BuildSummary(RSum)
 			If Len(RSum.FormError) > 0 Then Exit Sub
 			ReDim RSum.Status(RSum.Model.NumXs)

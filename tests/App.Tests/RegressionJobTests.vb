@@ -40,7 +40,8 @@ Public Class RegressionJobTests
     ''' sum(y ln mu - (y + 1) ln(1 + mu)) = -20.660380, the deviance against the saturated
     ''' -19.166548 is 2.987663, and the standard errors are sqrt(2.4 / 7) = 0.586 and
     ''' sqrt(2.4 / 7 + 0.25) = 0.770. An eleventh row of frequency 0 is read and not used: the run
-    ''' summary shows 11 rows read and 10 used.
+    ''' summary shows 11 rows read and 10 used. Intercept-only log likelihood (mean 2.7) -21.590516,
+    ''' so the fit statistics' pseudo R-squared is (LL - LL0) / (LLsat - LL0) = 0.383725.
     ''' </summary>
     <Fact>
     Public Sub GeometricRegressionOfTwoGroups()
@@ -65,6 +66,7 @@ Public Class RegressionJobTests
         ReportRun.AssertShows(report, 0.769972, 0.0005)
         Assert.Contains("Rows read" & StringTable.GetString(327389) & "11", report)
         Assert.Contains("Rows used" & StringTable.GetString(327389) & "10", report)
+        Assert.Contains("Pseudo R-squared" & StringTable.GetString(327389) & "0.38", report)
     End Sub
 
     ''' <summary>
