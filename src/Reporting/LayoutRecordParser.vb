@@ -48,6 +48,12 @@ Namespace Reporting
                         lines(15) = .BuildCheckBox("Normal up and down test", 1, 0, 0, "", 0, 0)
                         lines(16) = .BuildCheckBox("Corrected up and down test", 1, 0, 0, "", 0, 0)
                         lines(8) = .BuildCheckBox("Summary", 1, 0, 0, "", 0, 0)
+                        lines(9) = .BuildCheckBox("Run details", 0, 0, 0, "", 0, 0)
+                        lines(10) = .BuildCheckBox("Run length tables", 0, 0, 0, "", 0, 0)
+                        lines(41) = .BuildCheckBox("Counts", 1, 0, 0, "", 0, 0)
+                        lines(42) = .BuildCheckBox("Percent of row", 0, 0, 0, "", 0, 0)
+                        lines(43) = .BuildCheckBox("Percent of column", 0, 0, 0, "", 0, 0)
+                        lines(44) = .BuildCheckBox("Percent of total", 0, 0, 0, "", 0, 0)
                         lines(30) = .BuildCheckBox("Sequence plot", 0, 0, 0, "", 0, 0)
                     End With
             End Select

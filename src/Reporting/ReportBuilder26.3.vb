@@ -16,6 +16,10 @@ Partial Friend NotInheritable Class ReportBuilder26
             ' UpDownCount values yield UpDownCount - 1 differences, so that is the sequence length
             ' passed.
             CountingHelpers.CountRuns(_statistics.DirectionCount - 1, _statistics.CategoryCount, _statistics.Directions, _statistics.UpDownRunCount, _statistics.UpDownLongestRun, _statistics.UpDownLongestRunStart, _statistics.UpDownLongestRunCategory, _statistics.UpDownMaxRunLength, _statistics.UpDownRunLengthCounts, _statistics.UpDownRunLengthTotal)
+            ' The up-and-down column of the run details and the rows of its run-length table.
+            _statistics.FirstValueB = _statistics.UpDownMinimumRuns : _statistics.SecondValueB = _statistics.UpDownMaximumRuns : _statistics.ThirdValueB = _statistics.UpDownExpectedRuns : _statistics.TestStatisticB = _statistics.UpDownRunCount
+            _statistics.TotalCountB = _statistics.DirectionCount - 1 : _statistics.SecondaryRowCount = _statistics.UpDownMaxRunLength
+            _statistics.SecondaryRowNames = RunLengthRows(_statistics.UpDownRunLengthCounts, _statistics.GroupStatisticsB, _statistics.GroupCountsB)
         End If
 
     End Sub
@@ -88,10 +92,29 @@ Partial Friend NotInheritable Class ReportBuilder26
             End Select
 
             CountingHelpers.CountRuns(_statistics.TotalCount, _statistics.CategoryCount, _statistics.Signs, _statistics.RunCount, _statistics.LongestRun, _statistics.LongestRunStart, _statistics.LongestRunCategory, _statistics.MaxRunLength, _statistics.RunLengthCounts, _statistics.RunLengthTotal)
+            ' The run details and the run-length tables (rows 1 to the longest run, columns the
+            ' categories) read the runs under these names.
+            _statistics.FirstValue = _statistics.MinimumRuns : _statistics.SecondValue = _statistics.MaximumRuns : _statistics.ThirdValue = _statistics.ExpectedRuns : _statistics.TestStatistic = _statistics.RunCount
+            _statistics.RowCount = _statistics.MaxRunLength : _statistics.ColumnCount = _statistics.CategoryCount : _statistics.ColumnNames = _statistics.GroupNames
+            _statistics.RowNames = RunLengthRows(_statistics.RunLengthCounts, _statistics.GroupStatistics, Nothing)
 
         End If
 
     End Sub
+
+    ''' <summary>
+    ''' The row names 1 to the longest run of a run-length table, with each category's runs and the
+    ''' values in them.
+    ''' </summary>
+    Private Shared Function RunLengthRows(ByVal counts(,) As Integer, ByRef runs() As Double, ByRef values() As Integer) As String()
+        ReDim runs(counts.GetUpperBound(1)) : ReDim values(counts.GetUpperBound(1))
+        For m As Integer = 1 To counts.GetUpperBound(0)
+            For c As Integer = 1 To counts.GetUpperBound(1)
+                runs(c) += counts(m, c) : values(c) += m * counts(m, c)
+            Next
+        Next
+        Return Enumerable.Range(0, counts.GetUpperBound(0) + 1).Select(Function(m) CStr(m)).ToArray()
+    End Function
 
     ''' <summary>
     ''' Any tableKind other than 0 builds the two-column up-and-down table. All four outputs are

@@ -18,16 +18,29 @@ Public Class MiscJobTests
     ''' Runs test (334) of 3 8 1 9 4 7 2 6 5 10 about its mean 5.5: ten runs of five above and five
     ''' below, exact chance of ten or more 2/C(10,5) = 0.007937 (two-sided 0.015873); normal mean
     ''' 6, variance 20/9, z 2.683282; nine runs up and down of ten values, as many or more in
-    ''' 2 * 50521 of the 10! orders (0.027844).
+    ''' 2 * 50521 of the 10! orders (0.027844). Run details: expected runs 6, up and down
+    ''' (2 * 10 - 1) / 3 = 6.333333; 10 runs beside 9 up and down, 4 of them down; every run is
+    ''' one long, so the run-length tables' row 1 holds 5 above, 5 below (10) and 5 up, 4 down (9).
     ''' </summary>
     <Fact>
     Public Sub RunsAboveAndBelowTheMeanAndUpAndDown()
         Dim rows()() As String = {({"3"}), ({"8"}), ({"1"}), ({"9"}), ({"4"}), ({"7"}), ({"2"}), ({"6"}), ({"5"}), ({"10"})}
-        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_334_RunsAnalysis_1, 334, Sub(p) p.Textbox1(2).Text = "1")
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_334_RunsAnalysis_1, 334,
+            Sub(p)
+                p.Textbox1(2).Text = "1"
+                p.Checkbox1(9).CheckState = CheckState.Checked
+                p.Checkbox1(10).CheckState = CheckState.Checked
+            End Sub)
         ReportRun.AssertShows(report, 0.007937, 0.000001)
         ReportRun.AssertShows(report, 0.015873, 0.000001)
         ReportRun.AssertShows(report, 2.683282, 0.000001)
         ReportRun.AssertShows(report, 0.027844, 0.000001)
+        Dim cell = StringTable.GetString(327389)
+        Assert.Contains(StringTable.GetString(1285634) & cell & "6" & cell & StringTable.GetString(1285634) & cell & "6.33333333333333", report)
+        Assert.Contains(StringTable.GetString(1285798) & cell & "10" & cell & StringTable.GetString(1285798) & cell & "9", report)
+        Assert.Contains(StringTable.GetString(1286055) & cell & StringTable.GetString(198178) & "4", report)
+        Assert.Contains(vbTab & "1" & vbTab & "5" & vbTab & "5" & vbTab & "10" & vbTab, report)
+        Assert.Contains(vbTab & "1" & vbTab & "5" & vbTab & "4" & vbTab & "9" & vbTab, report)
     End Sub
 
     ''' <summary>
