@@ -150,6 +150,8 @@ Partial Friend NotInheritable Class AnalysisParameters
         MeanKind.SumSquares = LowerValues(2)
         AlternativeMeanKind.SumSquares = UpperValues(2)
 
+        ' The Z test takes the sigmas of cells 140 and 141 (0 none), as the two-sample t test's.
+        Lower = MathHelper.ReadDouble(Rows(140).Values(0)) : Upper = MathHelper.ReadDouble(Rows(141).Values(0))
         HypothesisTests.ComputeTTest2TwoMeans(MeanKind, AlternativeMeanKind, _ttest, Mode, DiscountFactor, Lower, Upper)
         ' Release runs only after the t-test has used the moment arrays.
         NonparametricTests.Release(MeanKind.N, LowerValues, SampleOne, NormTestOne)

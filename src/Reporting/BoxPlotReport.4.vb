@@ -146,7 +146,9 @@ Namespace Reporting
                 _meanOption.SumSquares = _observedValues(2)
                 _secondMeanOption.SumSquares = _expectedValues(2)
 
-                ' The t-test runs before Release, which takes the same moment arrays.
+                ' The t-test runs before Release, which takes the same moment arrays. The Z test
+                ' takes the sigmas of cells 140 and 141 (0 none), as the two-sample t test's.
+                _sumOfSquares = MathHelper.ReadDouble(_cells(140).ParagraphValues(0)) : _standardDeviation = MathHelper.ReadDouble(_cells(141).ParagraphValues(0))
                 HypothesisTests.ComputeTTest2TwoMeans(_meanOption, _secondMeanOption, _ttest, _phase, _complement, _sumOfSquares, _standardDeviation)
                 NonparametricTests.Release(_meanOption.N, _observedValues, _firstSample, _normalityTestOne)
                 NonparametricTests.Release(_secondMeanOption.N, _expectedValues, _secondSample, _normalityTestTwo)

@@ -104,7 +104,7 @@ Namespace Reporting
         ''' The panel of the two-sample tests with a margin (316, 414): the responses (63) and group
         ''' variables (126) or two columns (122 set, 123, 124), the margin (69) and the check box of
         ''' its sign (2, captioned as the run reads it), confidence (142), alpha (70), the
-        ''' Mann-Whitney test (75) and the plots (76-78 with their buttons).
+        ''' Mann-Whitney test (75), the Z test's sigmas (140, 141) and the plots (76-78 with their buttons).
         ''' </summary>
         Friend Sub TwoSampleMarginPanel(ByVal marginSignCaption As String, ByRef text As String, ByRef count As Integer, ByRef lines() As String, ByRef calculator As ButtonMetrics.ButtonWidthCalculator)
             text = "Variables"
@@ -121,6 +121,8 @@ Namespace Reporting
                 lines(2) = .BuildCheckBox(marginSignCaption, 0, 0, 0, "", 0, 0)
                 lines(142) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Confidence (%)", "95", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                 lines(70) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                lines(140) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "First sigma (0 no Z test)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
+                lines(141) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Second sigma (0 no Z test)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                 lines(75) = .BuildCheckBox("Mann-Whitney test", 1, 0, 0, "", 0, 0)
                 lines(76) = .BuildCheckBox("Histograms", 0, 0, 0, "", 0, 0)
                 lines(24) = .HistogramCommand(FENBEFEN.Enums._HistoPlotSubType.Regular, 25, lines)

@@ -18,7 +18,9 @@ Public Class MethodComparisonJobTests
     ''' Two-sample t test (316) of C1 against C2, the margin (0) above zero, so tested on the lower
     ''' side: means 11.92 and 12.05, pooled t -0.0946945 on 18 df, lower probability 0.4628018
     ''' (two-sided 0.9256037), one-sided 95% limits of the difference -0.13 -/+ 1.734064 *
-    ''' 1.372836 = -2.510584 and 2.250584, Welch df 17.932728.
+    ''' 1.372836 = -2.510584 and 2.250584, Welch df 17.932728. With sigmas 1.5 and 2 the Z test:
+    ''' standard error sqrt(1.5² / 10 + 2² / 10) = 0.790569, Z -0.164438, lower probability
+    ''' 0.434693, limits -0.13 -/+ 1.644854 * 0.790569 = -1.430371 and 1.170371.
     ''' </summary>
     <Fact>
     Public Sub TwoSampleTTestOfTwoColumns()
@@ -29,11 +31,16 @@ Public Class MethodComparisonJobTests
                 p.Checkbox1(2).CheckState = CheckState.Checked
                 p.Textbox1(123).Text = "1"
                 p.Textbox1(124).Text = "2"
+                p.Textbox1(140).Text = "1.5"
+                p.Textbox1(141).Text = "2"
             End Sub)
         ReportRun.AssertShows(report, -0.0946945, 0.0000001)
         ReportRun.AssertShows(report, 0.4628018, 0.0000001)
         ReportRun.AssertShows(report, -2.510584, 0.000001)
         ReportRun.AssertShows(report, 17.932728, 0.000001)
+        For Each value As Double In {-0.164438, 0.434693, -1.430371, 1.170371}
+            ReportRun.AssertShows(report, value, 0.000001)
+        Next
     End Sub
 
     ''' <summary>
