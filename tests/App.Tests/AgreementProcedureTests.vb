@@ -81,14 +81,14 @@ Public Class AgreementProcedureTests
         ReportRun.AssertShows(report, 0.030936, 0.0000005)
     End Sub
 
-    ''' <summary>The binary diagnostic test of two samples (173) on the counts typed, Wald differences, six decimals.</summary>
+    ''' <summary>The binary diagnostic test of two samples (173) on the counts typed, then the difference method (Wald when none), six decimals.</summary>
     Private Shared Function RunTwoSampleDiagnostic(ParamArray counts() As String) As String
         Return MultivariateTests.RunFromNavigator({}, Function(n) n.P_173_BinDiag2Sam1a, 173,
             Sub(p)
                 For k As Integer = 1 To 8
                     p.Textbox1(k).Text = counts(k - 1)
                 Next
-                p.Textbox1(11).Text = "0"
+                p.Textbox1(11).Text = If(counts.Length > 8, counts(8), "0")
                 p.Textbox1(12).Text = "6"
             End Sub)
     End Function
@@ -120,6 +120,18 @@ Public Class AgreementProcedureTests
         Dim report = RunTwoSampleDiagnostic("4", "6", "2", "8", "3", "7", "4", "6")
         ReportRun.AssertShows(report, 0.5, 0.000001)
         ReportRun.AssertShows(report, 0.691462, 0.000001)
+    End Sub
+
+    ''' <summary>
+    ''' Score differences (method 8) of 80/20 and 70/30 at the default level 95 (alpha 0.05, one-sided
+    ''' z 1.644854): the sensitivities' 0.1 has limits -0.000733 and 0.199724, where the score
+    ''' statistic is +z and -z.
+    ''' </summary>
+    <Fact>
+    Public Sub BinaryDiagnosticScoreDifferences()
+        Dim report = RunTwoSampleDiagnostic("80", "20", "80", "20", "70", "30", "70", "30", "8")
+        ReportRun.AssertShows(report, -0.000733, 0.000001)
+        ReportRun.AssertShows(report, 0.199724, 0.000001)
     End Sub
 
     ''' <summary>
