@@ -58,15 +58,15 @@ Namespace Reporting
       Mode = 0
 
       ' Only 0 and 1 are handled. Any other value leaves Mode and AbsoluteValue as they were,
-      ' and value 1 makes AbsoluteValue negative.
+      ' and value 0 makes AbsoluteValue negative.
       Select Case Rows(2).Values(0)
         Case 0
           Mode = 2
-          AbsoluteValue = System.Math.Abs(MathHelper.ReadDouble(Rows(69).Values(0)))
+          AbsoluteValue = -System.Math.Abs(MathHelper.ReadDouble(Rows(69).Values(0)))
 
         Case 1
           Mode = 1
-          AbsoluteValue = -System.Math.Abs(MathHelper.ReadDouble(Rows(69).Values(0)))
+          AbsoluteValue = System.Math.Abs(MathHelper.ReadDouble(Rows(69).Values(0)))
       End Select
 
       ' get var number for line type

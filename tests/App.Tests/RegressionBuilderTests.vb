@@ -8,9 +8,9 @@ Public Class RegressionBuilderTests
 
     ''' <summary>
     ''' Two-sample t test for non-inferiority (procedure 414) of column 1 (5.1 6.3 5.8 7.0 6.1 5.5)
-    ''' against column 2 (4.2 5.0 4.9 5.6 4.4), margin 1 tested on the upper side, 95% confidence:
-    ''' difference 1.146667, pooled standard error 0.372254, t (1.146667 - 1) / 0.372254 = 0.393996
-    ''' on 9 df, upper probability 0.351378 (two-sided 0.702756), one-sided limits 1.146667 -+
+    ''' against column 2 (4.2 5.0 4.9 5.6 4.4), margin 1 (check box 2 off: the upper side against -1,
+    ''' as 316 tests it), 95% confidence: difference 1.146667, pooled standard error 0.372254, t
+    ''' (1.146667 + 1) / 0.372254 = 5.766676 on 9 df, upper probability 0.000135, one-sided limits 1.146667 -+
     ''' 1.833113 * 0.372254 = 0.464284 and 1.829050; the first mean's limits 5.271605 and 6.661728;
     ''' Brown-Forsythe F (Levene about medians) 0.216260.
     ''' </summary>
@@ -26,8 +26,8 @@ Public Class RegressionBuilderTests
                 p.Textbox1(124).Text = "2"
                 p.Textbox1(69).Text = "1"
             End Sub)
-        ReportRun.AssertShows(report, 0.393996, 0.000001)
-        ReportRun.AssertShows(report, 0.351378, 0.000001)
+        ReportRun.AssertShows(report, 5.766676, 0.000001)
+        ReportRun.AssertShows(report, 0.000135, 0.000001)
         ReportRun.AssertShows(report, 0.464284, 0.000001)
         ReportRun.AssertShows(report, 1.82905, 0.000001)
         ReportRun.AssertShows(report, 5.271605, 0.000001)
