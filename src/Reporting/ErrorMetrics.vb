@@ -29,7 +29,7 @@ Module ErrorMetrics
                 score.T.c2993bfbaac794b0e8ed34de88b761fa5 = n12
                 score.T.c2ef998ad1736323ec44d6a51083bf7d2 = n21
                 score.T.c5d26343922600d3355d48ce8cf5cf2a7 = n22
-                score.Alpha = 2 * (1 - NormalDistribution.NormalCdf(z))
+                score.Alpha = 2 * NormalDistribution.NormalCdf(-z)
                 HypothesisCalculator.ComputeConfidenceLimits(0, score)
                 limits.Lower = score.CI.Lower - cc
                 limits.Upper = score.CI.Upper + cc

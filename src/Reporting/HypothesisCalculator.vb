@@ -51,7 +51,7 @@ Module HypothesisCalculator
             Return
         End If
         Dim p1 As Double = t.c445958fa8db26e97e3dbcd02c5944c3d / n1, p2 As Double = t.c2ef998ad1736323ec44d6a51083bf7d2 / n2
-        Dim alpha As Double = If(score.Alpha > 0 AndAlso score.Alpha < 1, score.Alpha, 0.05)
+        Dim alpha As Double = If(score.Alpha > 0 AndAlso score.Alpha <= 1, score.Alpha, 0.05)
         Dim z As Double = NormalDistribution.ComputeNormalQuantile(1 - alpha / 2)
         If kind = 0 Then
             score.CI.Value = p1 - p2

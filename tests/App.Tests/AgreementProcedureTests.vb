@@ -123,15 +123,19 @@ Public Class AgreementProcedureTests
     End Sub
 
     ''' <summary>
-    ''' Score differences (method 8) of 80/20 and 70/30 at the default level 95 (alpha 0.05, one-sided
-    ''' z 1.644854): the sensitivities' 0.1 has limits -0.000733 and 0.199724, where the score
-    ''' statistic is +z and -z.
+    ''' Score differences (method 8) of the sensitivities 80/20 and 70/30 at the default level 95
+    ''' (alpha 0.05, one-sided z 1.644854): 0.1 has limits -0.000733 and 0.199724, where the score
+    ''' statistic is +z and -z, and the lower probability 1 - Phi(3.235396) = 0.000607 (margin 0.1);
+    ''' the specificities' 0.85 - 0.7 = 0.15 lies above the margin: upper probability Phi(0.858516) =
+    ''' 0.804696.
     ''' </summary>
     <Fact>
     Public Sub BinaryDiagnosticScoreDifferences()
-        Dim report = RunTwoSampleDiagnostic("80", "20", "80", "20", "70", "30", "70", "30", "8")
+        Dim report = RunTwoSampleDiagnostic("80", "20", "15", "85", "70", "30", "30", "70", "8")
         ReportRun.AssertShows(report, -0.000733, 0.000001)
         ReportRun.AssertShows(report, 0.199724, 0.000001)
+        ReportRun.AssertShows(report, 0.000607, 0.000001)
+        ReportRun.AssertShows(report, 0.804696, 0.000001)
     End Sub
 
     ''' <summary>
