@@ -16,9 +16,8 @@ Partial Friend NotInheritable Class PlotReportBuilder
 		Dim pointIndex As Integer
 		Dim layoutMode As Integer = _layoutMode
 
-		' Only layout mode 1 rebuilds the rows; any other mode draws the _forestRows and
-		' _dataSet.Start already in place.
-		If layoutMode = 1 Then
+		' Each layout mode (1 to 4, cells 9, 10, 14, 15) rebuilds the rows.
+		If layoutMode >= 1 Then
 			' Unsorted rows keep their input order and fall into two fixed groups. Sorted rows are
 			' regrouped by section and get a summary row at the end.
 			If Not _isSortedByGroup Then

@@ -2,8 +2,8 @@ Namespace Reporting
     Partial Friend NotInheritable Class PlotReportWriter
 
         ''' <summary>
-        ''' Builds the forest plot: in mode 1 it fills _annotations from _sectionItems, copies them
-        ''' into the plot input, optionally opens the interactive editor, and then always draws.
+        ''' Builds the forest plot: in each mode (1 to 4) it fills _annotations from _sectionItems, copies
+        ''' them into the plot input, optionally opens the interactive editor, and then always draws.
         ''' </summary>
         Private Sub BuildForestPlot()
             ConfigureAxes()
@@ -13,10 +13,9 @@ Namespace Reporting
             Dim _InParms As ScatterPlots.SpInParmsType
             Dim Mean() As Double
 
-            ' Only mode 1 fills _annotations and resets SessionConfig.Start. In any other mode,
-            ' both keep their earlier values.
+            ' Each mode (cells 9, 10, 14, 15) fills _annotations and resets SessionConfig.Start.
             Select Case _forestMode
-                Case 1 'Xtabs
+                Case 1 To 4 'Xtabs
                     If _useFixedLayout = False Then
                         ' Free layout: one plot row per section item. Rows up to Mode go to group
                         ' 1 and the rest to group 2.

@@ -173,7 +173,7 @@ Module PlotWriter2
     Friend Function NewPlot(ByVal sp As ScatterPlots.SpInParmsType, ByVal xMin As Double, ByVal xMax As Double, ByVal yMin As Double, ByVal yMax As Double) As ScatterPlots.ScatterPlotType
         Dim plot As ScatterPlots.ScatterPlotType
         plot.Meta.Initialize(0)
-        ReDim plot.Axis(3)
+        ReDim plot.Axis(3), plot.DataLine(2)
         For slot As Integer = 0 To 3
             AxisDrawer.InitializeAxis(slot, plot.Axis(slot))
             plot.Axis(slot).Scale = 1

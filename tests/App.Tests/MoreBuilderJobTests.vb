@@ -90,7 +90,8 @@ Public Class MoreBuilderJobTests
     ''' (limits 0.307943, 0.831679, weights 33.2881%), risk ratio 0.593470, risk difference
     ''' -0.104477, heterogeneity Q of the odds ratios 0.038095 on 2 df (p 0.981133); the study
     ''' table shows the arms' counts 12 of 50 and 20 of 50 and their proportions 0.24 and 0.4; the
-    ''' report holds the studies' forest plot of each of the three measures.
+    ''' report holds the studies-and-total forest plot of each of the three measures and, last, the
+    ''' study plot of its rows: the run finishes.
     ''' </summary>
     <Fact>
     Public Sub MetaAnalysisOfProportionsPoolsStudies()
@@ -100,7 +101,7 @@ Public Class MoreBuilderJobTests
             ReportRun.AssertShows(report, expected, 0.000001)
         Next
         Assert.Contains("12" & StringTable.GetString(233980) & "50" & StringTable.GetString(119935) & "20" & StringTable.GetString(233980) & "50", report)
-        Assert.Equal(3, ReportSettings.EditorHost.textControl1.Images.Count())
+        Assert.Equal(4, ReportSettings.EditorHost.textControl1.Images.Count())
     End Sub
 
     ''' <summary>
@@ -109,7 +110,7 @@ Public Class MoreBuilderJobTests
     ''' variance, odds ratio 2.385284 (limits 1.138057, 4.999384), ratio 1.269477, difference
     ''' 0.091155, the test of the pooled odds ratio chi-square 5.301451 (p 0.021308); the study
     ''' table shows study 1's proportions 0.4 and 0.3 with their counts 20 of 50 and 15 of 50; the
-    ''' report holds the studies' forest plot of each of the three measures.
+    ''' report holds the studies-and-total forest plot of each of the three measures.
     ''' </summary>
     <Fact>
     Public Sub MetaAnalysisOfPairedProportionsPoolsStudies()
@@ -122,12 +123,12 @@ Public Class MoreBuilderJobTests
         Assert.Equal(3, ReportSettings.EditorHost.textControl1.Images.Count())
     End Sub
 
-    ''' <summary>The study columns C1 to C4 and the studies' forest plot (cell 9); alpha 0.05, the three measures and the summary, study and limits tables as the panel has them.</summary>
+    ''' <summary>The study columns C1 to C4 and the studies-and-total forest plot (cell 10); alpha 0.05, the three measures and the summary, study and limits tables as the panel has them.</summary>
     Private Shared Sub TypeStudyColumns(ByVal p As FENBEFEN.PanelFrm)
         For k As Integer = 1 To 4
             p.Textbox1(k).Text = CStr(k)
         Next
-        p.Checkbox1(9).CheckState = CheckState.Checked
+        p.Checkbox1(10).CheckState = CheckState.Checked
     End Sub
 
     ''' <summary>
