@@ -12,7 +12,9 @@ Public Class RegressionBuilderTests
     ''' as 316 tests it), 95% confidence: difference 1.146667, pooled standard error 0.372254, t
     ''' (1.146667 + 1) / 0.372254 = 5.766676 on 9 df, upper probability 0.000135, one-sided limits 1.146667 -+
     ''' 1.833113 * 0.372254 = 0.464284 and 1.829050; the first mean's limits 5.271605 and 6.661728;
-    ''' Brown-Forsythe F (Levene about medians) 0.216260.
+    ''' Brown-Forsythe F (Levene about medians) 0.216260. With sigmas 1.5 and 2 the Z test: standard
+    ''' error sqrt(1.5² / 6 + 2² / 5) = 1.083974, Z (1.146667 + 1) / 1.083974 = 1.980367, upper
+    ''' probability 0.023831, limits 1.146667 -+ 1.644854 * 1.083974 = -0.636312 and 2.929646.
     ''' </summary>
     <Fact>
     Public Sub NonInferiorityTTestComparesTwoColumns()
@@ -25,6 +27,8 @@ Public Class RegressionBuilderTests
                 p.Textbox1(123).Text = "1"
                 p.Textbox1(124).Text = "2"
                 p.Textbox1(69).Text = "1"
+                p.Textbox1(140).Text = "1.5"
+                p.Textbox1(141).Text = "2"
             End Sub)
         ReportRun.AssertShows(report, 5.766676, 0.000001)
         ReportRun.AssertShows(report, 0.000135, 0.000001)
@@ -32,6 +36,9 @@ Public Class RegressionBuilderTests
         ReportRun.AssertShows(report, 1.82905, 0.000001)
         ReportRun.AssertShows(report, 5.271605, 0.000001)
         ReportRun.AssertShows(report, 0.21626, 0.000001)
+        For Each value As Double In {1.980367, 0.023831, -0.636312, 2.929646}
+            ReportRun.AssertShows(report, value, 0.000001)
+        Next
     End Sub
 
     ''' <summary>
