@@ -155,6 +155,10 @@ Friend NotInheritable Class LayoutBuilder4
 		Stats.Sensitivity = Stats.P11RowLimits : Stats.FalseNegativeRate = Stats.P12RowLimits : Stats.FalsePositiveRate = Stats.P21RowLimits : Stats.Specificity = Stats.P22RowLimits
 		Stats.PositivePredictive = Stats.P11ColLimits : Stats.FalseOmissionRate = Stats.P12ColLimits : Stats.FalseDiscoveryRate = Stats.P21ColLimits : Stats.NegativePredictive = Stats.P22ColLimits
 		Stats.PrevalenceRate = Stats.Row1PropLimits : Stats.Accuracy = Stats.DiagPropLimits : Stats.ErrorRate = Stats.OffDiagPropLimits
+		' The likelihood ratios, as their formula cells show them; the method of their limits (cell
+		' 44) is named only by hidden notes, so the limits stay missing.
+		Stats.PositiveLikelihoodRatio.Value = Stats.Sensitivity.Value / Stats.FalsePositiveRate.Value : Stats.PositiveLikelihoodRatio.Lower = -1.7E+308 : Stats.PositiveLikelihoodRatio.Upper = -1.7E+308
+		Stats.NegativeLikelihoodRatio.Value = Stats.FalseNegativeRate.Value / Stats.Specificity.Value : Stats.NegativeLikelihoodRatio.Lower = -1.7E+308 : Stats.NegativeLikelihoodRatio.Upper = -1.7E+308
 		Stats.RowProp11 = Stats.P11Row : Stats.RowProp12 = Stats.P12Row : Stats.RowProp21 = Stats.P21Row : Stats.RowProp22 = Stats.P22Row : Stats.RowPropTotal1 = Stats.Col1Prop : Stats.RowPropTotal2 = Stats.Col2Prop
 		Stats.ColProp11 = Stats.P11Col : Stats.ColProp12 = Stats.P12Col : Stats.ColProp21 = Stats.P21Col : Stats.ColProp22 = Stats.P22Col : Stats.ColPropRow1 = Stats.Row1Prop : Stats.ColPropRow2 = Stats.Row2Prop
 

@@ -36,8 +36,9 @@ Public Class MoreBuilderJobTests
     ''' z 1.959964, with the row and column proportion tables on: sensitivity 40 / 50 = 0.8 (0.6696,
     ''' 0.8876), specificity 42 / 50 = 0.84 (0.7149, 0.9166), predictive values 40 / 48 = 0.8333
     ''' (0.7042, 0.9130) and 42 / 52 = 0.8077 (0.6810, 0.8920), accuracy 82 / 100 = 0.82 (0.7333,
-    ''' 0.8830), Youden's index 0.8 + 0.84 - 1 = 0.64; the second row's proportions 8 / 50 and
-    ''' 42 / 50, the first row's column proportions 40 / 48, 10 / 52 and its share 50 / 100.
+    ''' 0.8830), Youden's index 0.8 + 0.84 - 1 = 0.64, the likelihood ratios 0.8 / 0.16 = 5 and
+    ''' 0.2 / 0.84 = 0.2381 without limits; the second row's proportions 8 / 50 and 42 / 50, the
+    ''' first row's column proportions 40 / 48, 10 / 52 and its share 50 / 100.
     ''' </summary>
     <Fact>
     Public Sub DiagnosticTestStatisticsByScoreLimits()
@@ -57,6 +58,8 @@ Public Class MoreBuilderJobTests
         Assert.Contains(PlotJobTests.Line(StringTable.GetString(1006843), "0.8077", "0.6810", "0.8920"), report)
         Assert.Contains(PlotJobTests.Line(StringTable.GetString(1007142), "0.8200", "0.7333", "0.8830"), report)
         Assert.Contains(PlotJobTests.Line(StringTable.GetString(1006495), "0.6400"), report)
+        Assert.Contains(PlotJobTests.Line(StringTable.GetString(1007298), "5.0000", "", ""), report)
+        Assert.Contains(PlotJobTests.Line(StringTable.GetString(1007324), "0.2381", "", ""), report)
         Assert.Contains(PlotJobTests.Line(StringTable.GetString(1006200), "0.1600", "0.8400", "1.0000"), report)
         Assert.Contains(PlotJobTests.Line(StringTable.GetString(1006183), "0.8333", "0.1923", "0.5000"), report)
     End Sub
