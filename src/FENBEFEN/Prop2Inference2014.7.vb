@@ -89,6 +89,7 @@ Partial Public NotInheritable Class Prop2Inference2014
 		Profile.QuaternaryStage.NumSteps = 7
 		Profile.QuaternaryStage.Active = CInt(i)
 		Profile.njub = Reporting.MathHelper.ToNumber(Records(6).ParagraphValues(0))
+		Profile.Alpha = Profile.njub
 		' The stages and the boot model already hold Alpha when this range check fails.
 		If (Profile.Design.Alpha <= 0 Or Profile.Design.Alpha >= 1 Or Profile.njub <= 0 Or Profile.njub >= 1) Then
 			_crossTab.FormError = Reporting.StringTable.GetString(1005754)

@@ -8,7 +8,18 @@ Partial Public NotInheritable Class Prop2Inference2014
         Profile.Status = 1
 
         OddsRatioCalculator.ComputeTableMeasures(Profile)
+        ' The tests read the table's counts: group 1's successes and failures, then group 2's.
+        Profile.c2cc7103d59b7f98b50c889bb99eb3998 = Profile.Count11 : Profile.c6d0904ec9e67cbc4d86e4546c4a588bf = Profile.Count12
+        Profile.c80d8d5c09217a0777a2aea8333b31000 = Profile.Count21 : Profile.c61e6b93fd1192f21ae3f039a08c1e3c7 = Profile.Count22
         ProportionStatistics.FillPanelResults(Profile, _panelForm)
+        ' The limits of the difference by the Wald and the corrected z (interval rows 7 and 6), and
+        ' the odds ratio's logit limits without the added halves (row 72).
+        Dim z As Double = NormalDistribution.ComputeNormalQuantile(1 - Profile.Design.Alpha / 2)
+        ErrorMetrics.ComputeBounds(5, Profile.Count11, Profile.Count12, Profile.Count21, Profile.Count22, z, Profile.Ch2Lev)
+        ErrorMetrics.ComputeBounds(6, Profile.Count11, Profile.Count12, Profile.Count21, Profile.Count22, z, Profile.RR)
+        Dim logit, iterative, woolf As ConfidenceLimits.ConLimType
+        OddsRatioCalculator.ComputeOddsRatioLimits(Profile.Count11, Profile.Count12, Profile.Count21, Profile.Count22, z, logit, iterative, woolf)
+        Profile.P2T.SlopeRatio = woolf.Value : Profile.P2T.SlopeRatioLower = woolf.Lower : Profile.P2T.SlopeRatioUpper = woolf.Upper
 
         Profile.TableCounts.Status = 1  'done formatting 
         ' The table tests run only when at least one of the three test options is on.

@@ -72,6 +72,17 @@ Partial Public NotInheritable Class Props2corr2014
         ComputeCorrelation()
         'Check for error flag set in the correlation
         If _crossTab.ErrorFlag <> 0 Then Exit Sub
+        ' The paired statistics of the table (p1, p2, their difference with its limits, the
+        ' equivalence tests) at the confidence level's z and the test level's critical value; the
+        ' ratio's equivalence test is rCorrel.
+        With _cellRow
+            .Table.Count11 = .N11 : .Table.Count12 = .N12 : .Table.Count21 = .N21 : .Table.Count22 = .N22
+            .DeltaMuPoint5 = .ZValue : .BetaPuiss = .CriticalValue : .ConfidenceData2 = .rCorrel
+        End With
+        Reporting.TextLayout.ComputeStatistics(_cellRow)
+        _cellRow.rCorrel = _cellRow.ConfidenceData2
+        ' The discordant pairs' test, two-sided and lower tail, as the first test rows read them.
+        _cellRow.FourthStat.ProbLevel = _cellRow.FourthStat.UnParam : _cellRow.SeventhStat.ProbLevel = _cellRow.SeventhStat.UnParam
 
         ' Sorting follows both calculations so it sees their complete results.
         Reporting.RecordSorter.Sort(_cellRow)
