@@ -53,14 +53,15 @@ Public Class TwoProportionTests
     ''' limits 0.3 -/+ 1.959964 x 0.094868 = 0.114061, 0.485939, with the correction (1/50 + 1/50) / 2
     ''' 0.094061, 0.505939; the odds ratio's logit limits exp(ln 3.5 -/+ 1.959964 x 0.422577) =
     ''' 1.528867, 8.012469; the Wald z 3.162278 (p 0.001565), the corrected z 2.951459 (0.003163),
-    ''' Pearson's chi-square 9.090909 (0.002569), Yates' 7.919192 (0.004891), the likelihood ratio
-    ''' 9.240166 (0.002368), Fisher's two-sided p 0.004635 and mid-p 0.003772, those at most 0.003
-    ''' rejected (199614), the others not (199621).
+    ''' the score z 0.3 / sqrt(0.45 x 0.55 x (2 / 50) x 100 / 99) = 3 (0.0027), Pearson's
+    ''' chi-square 9.090909 (0.002569), Yates' 7.919192 (0.004891), the likelihood ratio 9.240166
+    ''' (0.002368), Fisher's two-sided p 0.004635 and mid-p 0.003772, those at most 0.003 rejected
+    ''' (199614), the others not (199621).
     ''' </summary>
     <Fact>
     Public Sub TwoProportionsTestsAndLimitsOfTypedCounts()
-        ' The summary (220), interval rows 7, 6 and 72 and test rows 11-14, 16, 19 and 21.
-        Dim report = Run(Function(n) n.P_332_Prop2, 332, {"30", "20", "15", "35"}, {220, 159, 158, 245, 167, 168, 169, 170, 172, 175, 177}, 5, "95", 6, "0.003")
+        ' The summary (220), interval rows 7, 6 and 72 and test rows 11-16, 19 and 21.
+        Dim report = Run(Function(n) n.P_332_Prop2, 332, {"30", "20", "15", "35"}, {220, 159, 158, 245, 167, 168, 169, 170, 171, 172, 175, 177}, 5, "95", 6, "0.003")
         Assert.Equal(0.6, Row(report, 1187195), 9)
         Assert.Equal(0.3, Row(report, 1187242), 9)
         Assert.Equal(0.3, Row(report, 1187289), 9)
@@ -73,6 +74,7 @@ Public Class TwoProportionTests
         AssertCells(Rows(report, 1197407)(1), 4, 199621, 2.951459, 0.003163)
         AssertCells(Rows(report, 1205458)(0), 4, 199614, 9.090909, 0.002569)
         AssertCells(Rows(report, 1205489)(0), 4, 199621, 7.919192, 0.004891)
+        AssertCells(Rows(report, 731595)(0), 4, 199614, 3, 0.0027)
         AssertCells(Rows(report, 731626)(0), 4, 199614, 9.240166, 0.002368)
         AssertCells(Rows(report, 1205530)(0), 5, 199621, 0.004635)
         AssertCells(Rows(report, 1205602)(0), 5, 199621, 0.003772)
