@@ -31,7 +31,6 @@ Partial Friend NotInheritable Class LayoutModel
         Dim CurrentGroup As Integer
         Dim Decimals As Integer
         Dim DisplayMode As Integer
-        Dim DistributionOption As Integer
         Dim ErrorDF As Double
         Dim GroupCount As Integer
         Dim GroupCounts() As Double

@@ -56,13 +56,16 @@ Public Class BuilderJobTests
     End Sub
 
     ''' <summary>
-    ''' One-way analysis of variance (5) of the groups above, with one comparison method (cell 22) at
-    ''' alpha 0.01 and both stored columns from C3: the mean square error 9 / 7 on 7 df gives t = 3 /
-    ''' sqrt(9 / 7 * 2 / 3) = 3.240370 for groups 1 and 2, 1.5 / sqrt(9 / 7 * 7 / 12) = 1.732051 for
-    ''' 1 and 3 and 4.5 / sqrt(9 / 7 * 7 / 12) = 5.196152 for 2 and 3; only the last passes t(0.995,
-    ''' 7) = 3.499483 (at 0.05, 2.364624, groups 1 and 2 differ too), so the groups by mean list 3
-    ''' (4.5) against 2, 1 (6) against none, 2 (9) against 3. The first row's residual is 5 - 6 = -1,
-    ''' the last row's 6 - 4.5 = 1.5.
+    ''' One-way analysis of variance (5) of the groups above, with two comparison methods (cells 21
+    ''' and 22) at alpha 0.01 and both stored columns from C3: the mean square error 9 / 7 on 7 df
+    ''' gives t = 3 / sqrt(9 / 7 * 2 / 3) = 3.240370 for groups 1 and 2, 1.5 / sqrt(9 / 7 * 7 / 12) =
+    ''' 1.732051 for 1 and 3 and 4.5 / sqrt(9 / 7 * 7 / 12) = 5.196152 for 2 and 3; only the last
+    ''' passes t(0.995, 7) = 3.499483 (at 0.05, 2.364624, groups 1 and 2 differ too). Method 1 takes
+    ''' the studentized range of the means' span over sqrt(9 / 7 * (1/3 + 1/3 + 1/4) / 3) on 7 df:
+    ''' 3 and 1 q 2.393172 (p 0.134439), 1 and 2 q 4.786344 (p 0.011687), 3 and 2 q 7.179516 over
+    ''' three means (p 0.003556). So both tables of the groups by mean list 3 (4.5) against 2, 1 (6)
+    ''' against none, 2 (9) against 3. The first row's residual is 5 - 6 = -1, the last row's 6 -
+    ''' 4.5 = 1.5.
     ''' </summary>
     <Fact>
     Public Sub OneWayAnovaComparisonsAndStoredColumns()
@@ -73,13 +76,13 @@ Public Class BuilderJobTests
                 p.Textbox1(2).Text = "2"
                 p.Textbox1(131).Text = "3"
                 p.Combobox1(27).Text = "0.01"
-                ' The other pages off, one comparison method and the two stored columns on.
-                For Each box In {12, 13, 14, 15, 16, 127, 22, 132, 133}
-                    p.Checkbox1(box).CheckState = If({22, 132, 133}.Contains(box), CheckState.Checked, CheckState.Unchecked)
+                ' The other pages off, two comparison methods and the two stored columns on.
+                For Each box In {12, 13, 14, 15, 16, 127, 21, 22, 132, 133}
+                    p.Checkbox1(box).CheckState = If({21, 22, 132, 133}.Contains(box), CheckState.Checked, CheckState.Unchecked)
                 Next
             End Sub)
         Dim flat = Text.RegularExpressions.Regex.Replace(report, "\['\d+'\]|\s+", " ")
-        Assert.Matches(" 3 +4 +4\.5000 +2 +1 +3 +6\.0000 +2 +3 +9\.0000 +3 ", flat)
+        Assert.Equal(2, Text.RegularExpressions.Regex.Matches(flat, " 3 +4 +4\.5000 +2 +1 +3 +6\.0000 +2 +3 +9\.0000 +3 ").Count)
         Dim sheet = AppContext.ActiveDocument.Grid.DataSheet
         Assert.Equal({"-1", "6", "1.5", "4.5"}, {sheet.GetText(0, 2), sheet.GetText(0, 3), sheet.GetText(9, 2), sheet.GetText(9, 3)})
     End Sub
