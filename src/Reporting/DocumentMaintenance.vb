@@ -50,7 +50,9 @@ Module DocumentMaintenance
                 item.Tag = CInt(parts(1))
                 AddHandler item.Click, AddressOf MenuSetup.HandleProcMenuClick
             End If
-            HookProcedureItems(item.DropDownItems)
+            ' Only items that open a submenu are walked: reading DropDownItems makes an item a drop-down,
+            ' whose window every later menu refresh kept.
+            If item.HasDropDownItems Then HookProcedureItems(item.DropDownItems)
         Next
     End Sub
 
