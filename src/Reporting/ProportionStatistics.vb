@@ -936,9 +936,10 @@ StepStage:
                     diff = p1 - p2
                     If success1 > 0.0 And success2 > 0.0 Then
                         se = Sqrt(p1 * (1.0 - p1) / n1 + p2 * (1.0 - p2) / n2)
-                        ' The half-unit correction is added for a positive hypothesized value and
-                        ' subtracted otherwise. Two groups of 20 give 0.5 * (1/20 + 1/20) = 0.05.
-                        If hypValue > 0.0 Then
+                        ' The half-unit correction moves the difference toward the hypothesized value
+                        ' (it took its side from the sign of that value alone, so a difference below 0
+                        ' was moved away from 0). Two groups of 20 give 0.5 * (1/20 + 1/20) = 0.05.
+                        If diff - hypValue < 0.0 Then
                             statistic = (diff - hypValue + 0.5 * (1.0 / n1 + 1.0 / n2)) / se
                         Else
                             statistic = (diff - hypValue - 0.5 * (1.0 / n1 + 1.0 / n2)) / se

@@ -56,7 +56,8 @@ Public Class TwoProportionTests
     ''' the score z 0.3 / sqrt(0.45 x 0.55 x (2 / 50) x 100 / 99) = 3 (0.0027), Pearson's
     ''' chi-square 9.090909 (0.002569), Yates' 7.919192 (0.004891), the likelihood ratio 9.240166
     ''' (0.002368), Fisher's two-sided p 0.004635 and mid-p 0.003772, those at most 0.003 rejected
-    ''' (199614), the others not (199621).
+    ''' (199614), the others not (199621). 18 of 42 and 29 of 38 at level 0.0025: the correction
+    ''' moves the difference -0.334586 toward 0, z -3.008145 (0.002628), not rejected.
     ''' </summary>
     <Fact>
     Public Sub TwoProportionsTestsAndLimitsOfTypedCounts()
@@ -78,6 +79,8 @@ Public Class TwoProportionTests
         AssertCells(Rows(report, 731626)(0), 4, 199614, 9.240166, 0.002368)
         AssertCells(Rows(report, 1205530)(0), 5, 199621, 0.004635)
         AssertCells(Rows(report, 1205602)(0), 5, 199621, 0.003772)
+        report = Run(Function(n) n.P_332_Prop2, 332, {"18", "24", "29", "9"}, {168}, 5, "95", 6, "0.0025")
+        AssertCells(Rows(report, 1197407)(1), 4, 199621, -3.008145, 0.002628)
     End Sub
 
     ''' <summary>
