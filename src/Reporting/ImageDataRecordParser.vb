@@ -14,7 +14,7 @@ Namespace Reporting
                 Case 413
                     ScriptRecordParser.MarginTestPanel(MarginTTests.Design.OneSample, MarginTTests.Hypothesis.Equivalence, text, count, lines, calculator)
                 Case 414
-                    ScriptRecordParser.TwoSampleMarginPanel("Margin below zero", text, count, lines, calculator)
+                    ScriptRecordParser.TwoSampleMarginPanel("Margin above zero", text, count, lines, calculator)
             End Select
         End Sub
     End Module

@@ -19,10 +19,11 @@ Public Class RegressionBuilderTests
     <Fact>
     Public Sub NonInferiorityTTestComparesTwoColumns()
         Dim rows()() As String = {({"5.1", "4.2"}), ({"6.3", "5.0"}), ({"5.8", "4.9"}), ({"7.0", "5.6"}), ({"6.1", "4.4"}), ({"5.5", ""})}
-        ' Two-column input of columns 1 and 2, margin 1 (above zero, as the panel starts); the
+        ' Two-column input of columns 1 and 2, margin 1 (check box 2 off, as the panel starts); the
         ' panel's 95% confidence and alpha 0.05.
         Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_414_TTest2NI, 414,
             Sub(p)
+                Assert.Equal("Margin above zero", p.Checkbox1(2).Text)
                 p.Checkbox1(122).CheckState = CheckState.Checked
                 p.Textbox1(123).Text = "1"
                 p.Textbox1(124).Text = "2"
