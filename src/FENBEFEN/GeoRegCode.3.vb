@@ -225,6 +225,7 @@ Partial Public NotInheritable Class GeoRegCode
                             End If
 
                             grs.DevP = grs.DevP + .Gamma * DevResid
+                            grs.Pearson = grs.Pearson + .Gamma * .Tolerance * .Tolerance
                             ' Signed deviance residual sqrt(2d), carrying the sign of y - mu. For
                             ' example, d = 2 gives ±2.
                             .Mean = Sqrt(Abs(DevResid + DevResid))

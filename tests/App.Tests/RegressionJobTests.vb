@@ -41,7 +41,9 @@ Public Class RegressionJobTests
     ''' -19.166548 is 2.987663, and the standard errors are sqrt(2.4 / 7) = 0.586 and
     ''' sqrt(2.4 / 7 + 0.25) = 0.770. An eleventh row of frequency 0 is read and not used: the run
     ''' summary shows 11 rows read and 10 used. Intercept-only log likelihood (mean 2.7) -21.590516,
-    ''' so the fit statistics' pseudo R-squared is (LL - LL0) / (LLsat - LL0) = 0.383725.
+    ''' so the fit statistics' pseudo R-squared is (LL - LL0) / (LLsat - LL0) = 0.383725. The
+    ''' dispersion diagnostics: Pearson chi-square sum((y - mu)^2 / (mu + mu^2)) = 43/21 = 2.047619,
+    ''' 0.255952 over its 10 - 2 df, and deviance / df 0.373458.
     ''' </summary>
     <Fact>
     Public Sub GeometricRegressionOfTwoGroups()
@@ -67,6 +69,9 @@ Public Class RegressionJobTests
         Assert.Contains("Rows read" & StringTable.GetString(327389) & "11", report)
         Assert.Contains("Rows used" & StringTable.GetString(327389) & "10", report)
         Assert.Contains("Pseudo R-squared" & StringTable.GetString(327389) & "0.38", report)
+        Assert.Contains("Pearson chi-square" & StringTable.GetString(327389) & "2.05", report)
+        Assert.Contains("Pearson / df" & StringTable.GetString(327389) & "0.26", report)
+        Assert.Contains("Deviance / df" & StringTable.GetString(327389) & "0.37", report)
     End Sub
 
     ''' <summary>
