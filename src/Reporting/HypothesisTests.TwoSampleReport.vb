@@ -44,7 +44,9 @@ Partial Module HypothesisTests
         ReportPrinter.ApplyFormatting(he, 0, 0)
         WriteTestRow("T (equal variances)", ttest.Equal, valueFormat, probFormat, he, side)
         WriteTestRow("T (unequal variances)", ttest.Unequal, valueFormat, probFormat, he, side)
-        WriteTestRow("Z", ttest.Z, valueFormat, probFormat, he, side)
+        ' The Z row was written always, zeros and probability 0 when no sigmas were typed; it is
+        ' written only when ComputeTTest2TwoMeans computed it (both sigmas above 0: its SE above 0).
+        If ttest.Z.SE > 0 Then WriteTestRow("Z", ttest.Z, valueFormat, probFormat, he, side)
         ReportPrinter.WriteBlankLine(he)
 
         ReportPrinter.WriteCells("Brown-Forsythe F", 0, ValueFormatter.FormatValue(variance.FRatio, valueFormat), 0,

@@ -20,20 +20,22 @@ Public Class MethodComparisonJobTests
     ''' (two-sided 0.9256037), one-sided 95% limits of the difference -0.13 -/+ 1.734064 *
     ''' 1.372836 = -2.510584 and 2.250584, Welch df 17.932728. With sigmas 1.5 and 2 the Z test:
     ''' standard error sqrt(1.5² / 10 + 2² / 10) = 0.790569, Z -0.164438, lower probability
-    ''' 0.434693, limits -0.13 -/+ 1.644854 * 0.790569 = -1.430371 and 1.170371.
+    ''' 0.434693, limits -0.13 -/+ 1.644854 * 0.790569 = -1.430371 and 1.170371. With no sigmas
+    ''' there is no Z test, and no Z row.
     ''' </summary>
     <Fact>
     Public Sub TwoSampleTTestOfTwoColumns()
         ' Two columns, C1 and C2; the panel's 95% limits and test alpha 0.05.
-        Dim report = MultivariateTests.RunFromNavigator(Pairs, Function(n) n.P_316_TTest2NI, 316,
+        Dim run = Function(sigmaOne As String, sigmaTwo As String) MultivariateTests.RunFromNavigator(Pairs, Function(n) n.P_316_TTest2NI, 316,
             Sub(p)
                 p.Checkbox1(122).CheckState = CheckState.Checked
                 p.Checkbox1(2).CheckState = CheckState.Checked
                 p.Textbox1(123).Text = "1"
                 p.Textbox1(124).Text = "2"
-                p.Textbox1(140).Text = "1.5"
-                p.Textbox1(141).Text = "2"
+                p.Textbox1(140).Text = sigmaOne
+                p.Textbox1(141).Text = sigmaTwo
             End Sub)
+        Dim report = run("1.5", "2")
         ReportRun.AssertShows(report, -0.0946945, 0.0000001)
         ReportRun.AssertShows(report, 0.4628018, 0.0000001)
         ReportRun.AssertShows(report, -2.510584, 0.000001)
@@ -41,6 +43,7 @@ Public Class MethodComparisonJobTests
         For Each value As Double In {-0.164438, 0.434693, -1.430371, 1.170371}
             ReportRun.AssertShows(report, value, 0.000001)
         Next
+        Assert.DoesNotContain(StringTable.GetString(327846) & "Z" & StringTable.GetString(327389), run("", ""))
     End Sub
 
     ''' <summary>
