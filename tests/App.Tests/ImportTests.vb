@@ -38,13 +38,16 @@ Public Class ImportTests
         main.Show()
         main.DataSheet.SetText(0, 0, "7")
         Dim messages As New List(Of String)
-        ' The file dialog takes the path in its name box; a message box's text is read from Mono's form.
+        ' The file dialog takes the folder, then the path, in its name box (it opens in the desktop folder, which a
+        ' fresh machine lacks); a message box's text is read from Mono's form.
         Using closer As New Timer With {.Interval = 500}
             AddHandler closer.Tick, Sub()
                                         For Each f In Application.OpenForms.Cast(Of Form).Where(Function(w) w.Modal).ToList()
                                             If f.GetType().DeclaringType Is GetType(CommonDialog) Then
-                                                f.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = path
-                                                f.AcceptButton.PerformClick()
+                                                For Each typed In {IO.Path.GetDirectoryName(path), path}
+                                                    f.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = typed
+                                                    f.AcceptButton.PerformClick()
+                                                Next
                                             Else
                                                 Dim text = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
                                                 If text IsNot Nothing Then messages.Add(CStr(text.GetValue(f)))
