@@ -51,7 +51,7 @@ Partial Public NotInheritable Class CircularCorr
                 ' The break is skipped after the last group, so no trailing page is started. -1 is
                 ' the Visual Basic value of True.
                 ReportSettings.PageLayout.PageBreakFlag = -1
-                _sectionPhase = 0
+                _sectionPhase = 1
                 ReportPrinter.InsertPageBreakIfNeeded(_headerSettings)
             End If
         Next

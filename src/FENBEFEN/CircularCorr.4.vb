@@ -46,7 +46,7 @@ Partial Public NotInheritable Class CircularCorr
             ' one.
             If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit And _groupIndex < _roseSettings.NumGroups Then
                 ReportSettings.PageLayout.PageBreakFlag = -1
-                _sectionPhase = 0
+                _sectionPhase = 1
                 ReportPrinter.InsertPageBreakIfNeeded(_headerSettings)
             End If
         Next _groupIndex

@@ -45,7 +45,7 @@ Partial Public NotInheritable Class CircularCorr
             ' before the notes.
             If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit And _groupIndex < _roseSettings.NumGroups Then
                 ReportSettings.PageLayout.PageBreakFlag = -1
-                _sectionPhase = 0
+                _sectionPhase = 1
                 ReportPrinter.InsertPageBreakIfNeeded(_headerSettings)
             End If
         Next

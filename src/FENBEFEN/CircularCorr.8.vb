@@ -43,7 +43,7 @@ Partial Public NotInheritable Class CircularCorr
 					Call ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(340341), 0, StringTable.GetString(821983), 0, StringTable.GetString(188752), 0, StringTable.GetString(799963), 0, _headerSettings)
 					Call ReportPrinter.ApplyFormatting(_headerSettings, 0, 0)
 					' Clearing the phase means the title and column headings print only before the
-					' first row.
+					' first row of a page.
 					_sectionPhase = 0
 				End If
 				' ReDim gives a fresh array for every row, and only slots 1 to 5 are filled.
@@ -59,8 +59,7 @@ Partial Public NotInheritable Class CircularCorr
 				If (ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit) And (_groupIndex < _roseSettings.NumGroups) Then
 
 					ReportSettings.PageLayout.PageBreakFlag = -1
-					' The phase stays 0 here, so this routine writes no headings on the new page.
-					_sectionPhase = 0
+					_sectionPhase = 1
 
 					Call ReportPrinter.InsertPageBreakIfNeeded(_headerSettings)
 				End If

@@ -47,9 +47,7 @@ Partial Public NotInheritable Class CircularCorr
             ' no empty page follows the last row.
             If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit And _groupIndex < _roseSettings.NumGroups Then
                 ReportSettings.PageLayout.PageBreakFlag = -1
-                ' Clearing the phase here means the column header block is written only once per
-                ' section, even after a page break.
-                _sectionPhase = 0
+                _sectionPhase = 1
                 ReportPrinter.InsertPageBreakIfNeeded(_headerSettings)
             End If
         Next

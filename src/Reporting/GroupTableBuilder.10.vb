@@ -11,8 +11,7 @@ Partial Friend NotInheritable Class GroupTableBuilder
         _firstPass = 1
         _sheet.FirstSectionTitle = 1
         For _groupIndex = 1 To _options.NumGroups
-            ' Title and headers are written once, before the first row; later pages get no new
-            ' header rows.
+            ' Title and headers are written before the first row and again on each new page.
             If _firstPass = 1 Then
                 ' The layout width grows with the number of groups and depends on ShowNotes, so
                 ' notes add to it.
@@ -53,7 +52,7 @@ Partial Friend NotInheritable Class GroupTableBuilder
             ' Breaks only while groups remain, so no empty page follows the last row.
             If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit And _groupIndex < _options.NumGroups Then
                 ReportSettings.PageLayout.PageBreakFlag = -1
-                _firstPass = 0
+                _firstPass = 1
                 ReportPrinter.InsertPageBreakIfNeeded(_sheet)
             End If
         Next _groupIndex

@@ -53,11 +53,11 @@ Friend NotInheritable Partial Class GroupTableBuilder
                 _rowValues(7) = ValueFormatter.FormatValue(_options.KappaTest(ColumnWidth), FormatPattern)
                 _rowValues(8) = ValueFormatter.FormatValue(_options.KappaProb(ColumnWidth), FormatPattern)
                 ReportPrinter.WriteRow(_rowValues(1), _columnSpacing, _rowValues(2), _columnSpacing, _rowValues(3), _columnSpacing, _rowValues(4), _columnSpacing, _rowValues(5), _columnSpacing, _rowValues(6), _columnSpacing, _rowValues(7), _columnSpacing, _rowValues(8), _columnSpacing, _sheet)
-                ' The flag is set before the call, and the heading flag is cleared so the heading
-                ' block is not written again inside this loop.
+                ' The flag is set before the call, and the heading flag is set so the heading
+                ' block is written again on the new page.
                 If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit And _groupIndex < _options.NumGroups Then
                     ReportSettings.PageLayout.PageBreakFlag = -1
-                    _firstPass = 0
+                    _firstPass = 1
                     ReportPrinter.InsertPageBreakIfNeeded(_sheet)
                 End If
             Next
@@ -111,7 +111,7 @@ Friend NotInheritable Partial Class GroupTableBuilder
                 ReportPrinter.Invoke(_rowValues(1), _columnSpacing, _rowValues(2), _columnSpacing, _rowValues(3), _columnSpacing, _rowValues(4), _columnSpacing, _rowValues(5), _columnSpacing, _sheet)
                 If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit And _groupIndex < _options.NumGroups Then
                     ReportSettings.PageLayout.PageBreakFlag = -1
-                    _firstPass = 0
+                    _firstPass = 1
                     ReportPrinter.InsertPageBreakIfNeeded(_sheet)
                 End If
             Next

@@ -3,8 +3,8 @@ Namespace Reporting
   Partial Friend NotInheritable Class GroupTableBuilder
 
     ''' <summary>
-    ''' Prints one row per group. Column headings are printed only on the first pass, so they are
-    ''' not repeated after a page break.
+    ''' Prints one row per group. Column headings are printed on the first pass and again after a
+    ''' page break.
     ''' </summary>
     Private Sub WriteGroupTable2()
       _firstPass = 1
@@ -52,7 +52,7 @@ Namespace Reporting
         ' page behind it.
         If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit And _groupIndex < _options.NumGroups Then
           ReportSettings.PageLayout.PageBreakFlag = -1
-          _firstPass = 0
+          _firstPass = 1
           ReportPrinter.InsertPageBreakIfNeeded(_sheet)
         End If
       Next

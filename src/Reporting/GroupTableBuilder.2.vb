@@ -90,7 +90,7 @@ Namespace Reporting
                     ReportSettings.PageLayout.PageBreakFlag = -1
 
                     '-  This second flag is set so page heading won't be printed right away.
-                    _firstPass = 0
+                    _firstPass = 1
                     ' Reached only while groups remain, so no break is forced after the last row.
                     ReportPrinter.InsertPageBreakIfNeeded(_sheet)
                 End If
@@ -192,7 +192,7 @@ Namespace Reporting
                     ReportSettings.PageLayout.PageBreakFlag = -1
 
                     '-  This second flag is set so page heading won't be printed right away.
-                    _firstPass = 0
+                    _firstPass = 1
                     ReportPrinter.InsertPageBreakIfNeeded(_sheet)
                 End If
             Next

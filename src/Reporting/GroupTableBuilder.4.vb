@@ -5,7 +5,7 @@ Namespace Reporting
     Partial Friend NotInheritable Class GroupTableBuilder
 
         Private Sub BuildReport2()
-            ' Set to 1 so the title and headings are written only once, on the first group.
+            ' Set to 1 so the title and headings are written on the first group (and after a break).
             _firstPass = 1
             _sheet.FirstSectionTitle = 1
 
@@ -52,7 +52,7 @@ Namespace Reporting
                 ' row.
                 If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit And _groupIndex < _options.NumGroups Then
                     ReportSettings.PageLayout.PageBreakFlag = -1
-                    _firstPass = 0
+                    _firstPass = 1
                     Call ReportPrinter.InsertPageBreakIfNeeded(_sheet)
                 End If
             Next

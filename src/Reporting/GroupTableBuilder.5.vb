@@ -42,11 +42,10 @@ Partial Friend NotInheritable Class GroupTableBuilder
 			ReportPrinter.WriteRow(_rowValues(1), _columnSpacing, _rowValues(2), _columnSpacing, _rowValues(3), _columnSpacing, _rowValues(4), _columnSpacing, _rowValues(5), _columnSpacing, _rowValues(6), _columnSpacing, _rowValues(7), _columnSpacing, _rowValues(8), _columnSpacing, _sheet)
 
 			' The break is taken only while groups remain, so the last row never leaves an empty
-			' page. Clearing _firstPass keeps the headings from being printed again after the
-			' break.
+			' page.
 			If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit And _groupIndex < _options.NumGroups Then
 				ReportSettings.PageLayout.PageBreakFlag = -1
-				_firstPass = 0
+				_firstPass = 1
 				ReportPrinter.InsertPageBreakIfNeeded(_sheet)
 			End If
 		Next

@@ -2,8 +2,7 @@ Namespace Reporting
     Partial Friend NotInheritable Class GroupTableBuilder
 
         Private Sub Render()
-            ' Reset on every call so the headings are written once per render, on the first group
-            ' only.
+            ' Reset on every call so the headings are written on the first group (and after a break).
             _firstPass = 1
             _sheet.FirstSectionTitle = 1
 
@@ -47,9 +46,7 @@ Namespace Reporting
                 ' If there is not enough room for more lines, start a new page.
                 If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit And _groupIndex < _options.NumGroups Then
                     ReportSettings.PageLayout.PageBreakFlag = -1
-                    ' Headings print only while _firstPass is 1, so they are not repeated on the
-                    ' new page.
-                    _firstPass = 0
+                    _firstPass = 1
                     ReportPrinter.InsertPageBreakIfNeeded(_sheet)
                 End If
 

@@ -66,8 +66,7 @@ Partial Friend NotInheritable Class GroupTableBuilder
             If ReportSettings.PageLayout.CurrentPage >=
                 ReportSettings.PageLayout.PageLimit And _groupIndex < _options.NumGroups Then
                 ReportSettings.PageLayout.PageBreakFlag = -1
-                ' Keeps _firstPass at 0, so the headings are not written again on the new page.
-                _firstPass = 0
+                _firstPass = 1
                 ReportPrinter.InsertPageBreakIfNeeded(_sheet)
             End If
         Next _groupIndex

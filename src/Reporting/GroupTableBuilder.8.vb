@@ -47,8 +47,7 @@ Partial Friend NotInheritable Class GroupTableBuilder
             If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit And _groupIndex < _options.NumGroups Then
                 ' This flag is set before InsertPageBreakIfNeeded is called.
                 ReportSettings.PageLayout.PageBreakFlag = -1
-                ' _firstPass stays 0 here, so headings are not printed again after a page break.
-                _firstPass = 0
+                _firstPass = 1
                 ReportPrinter.InsertPageBreakIfNeeded(_sheet)
             End If
         Next _groupIndex

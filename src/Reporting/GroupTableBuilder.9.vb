@@ -5,9 +5,9 @@ Partial Friend NotInheritable Class GroupTableBuilder
     '================================================================================
 
     ''' <summary>
-    ''' Writes the heading block once, then one row per group, moving to a new page when the page
-    ''' limit is reached while groups remain. If NumGroups is 0, no headings or rows are written,
-    ''' but the blank line and any notes still are.
+    ''' Writes the heading block, then one row per group, moving to a new page (and heading it
+    ''' again) when the page limit is reached while groups remain. If NumGroups is 0, no headings
+    ''' or rows are written, but the blank line and any notes still are.
     ''' </summary>
     Private Sub BuildReport()
 
@@ -64,7 +64,7 @@ Partial Friend NotInheritable Class GroupTableBuilder
             ' No break is made after the last group, so the notes follow the table directly.
             If (ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit And _groupIndex < _options.NumGroups) Then
                 ReportSettings.PageLayout.PageBreakFlag = -1
-                _firstPass = 0
+                _firstPass = 1
                 ReportPrinter.InsertPageBreakIfNeeded(_sheet)
             End If
         Next _groupIndex
