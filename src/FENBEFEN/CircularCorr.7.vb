@@ -52,7 +52,7 @@ Partial Public NotInheritable Class CircularCorr
             ' the notes.
             If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit And _groupIndex < _roseSettings.NumGroups Then
                 ReportSettings.PageLayout.PageBreakFlag = -1
-                _sectionPhase = 0
+                _sectionPhase = 1
                 Call ReportPrinter.InsertPageBreakIfNeeded(_headerSettings)
             End If
         Next _groupIndex
