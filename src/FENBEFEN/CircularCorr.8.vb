@@ -56,7 +56,7 @@ Partial Public NotInheritable Class CircularCorr
 				Call ReportPrinter.Invoke(_rowValues(1), _zeroPad, _rowValues(2), _zeroPad, _rowValues(3), _zeroPad, _rowValues(4), _zeroPad, _rowValues(5), _zeroPad, _headerSettings)
 
 				' Start a new page when this one is full
-				If (ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit) And (_groupIndex < _roseSettings.NumGroups) Then
+				If (ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit) And (_pairCount < _roseSettings.NumGroups * (_roseSettings.NumGroups - 1) \ 2) Then
 
 					ReportSettings.PageLayout.PageBreakFlag = -1
 					_sectionPhase = 1

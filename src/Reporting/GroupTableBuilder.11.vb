@@ -55,7 +55,7 @@ Friend NotInheritable Partial Class GroupTableBuilder
                 ReportPrinter.WriteRow(_rowValues(1), _columnSpacing, _rowValues(2), _columnSpacing, _rowValues(3), _columnSpacing, _rowValues(4), _columnSpacing, _rowValues(5), _columnSpacing, _rowValues(6), _columnSpacing, _rowValues(7), _columnSpacing, _rowValues(8), _columnSpacing, _sheet)
                 ' The flag is set before the call, and the heading flag is set so the heading
                 ' block is written again on the new page.
-                If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit And _groupIndex < _options.NumGroups Then
+                If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit And ColumnWidth < _options.NumGroups * (_options.NumGroups - 1) \ 2 Then
                     ReportSettings.PageLayout.PageBreakFlag = -1
                     _firstPass = 1
                     ReportPrinter.InsertPageBreakIfNeeded(_sheet)
@@ -109,7 +109,7 @@ Friend NotInheritable Partial Class GroupTableBuilder
                 _rowValues(4) = ValueFormatter.FormatValue(CellStyles(GroupRowIndex, FirstRow).Statistic, FormatPattern)
                 _rowValues(5) = ValueFormatter.FormatValue(CellStyles(GroupRowIndex, FirstRow).Probability, FormatPattern)
                 ReportPrinter.Invoke(_rowValues(1), _columnSpacing, _rowValues(2), _columnSpacing, _rowValues(3), _columnSpacing, _rowValues(4), _columnSpacing, _rowValues(5), _columnSpacing, _sheet)
-                If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit And _groupIndex < _options.NumGroups Then
+                If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit And ColumnWidth < _options.NumGroups * (_options.NumGroups - 1) \ 2 Then
                     ReportSettings.PageLayout.PageBreakFlag = -1
                     _firstPass = 1
                     ReportPrinter.InsertPageBreakIfNeeded(_sheet)
