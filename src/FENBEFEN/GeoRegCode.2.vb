@@ -229,7 +229,7 @@ Partial Public NotInheritable Class GeoRegCode
 
         Call Reporting.CellWriter.CheckFactor(GeoRegSum.Model.Vars(GeoRegSum.YPos))
         For TC = 1 To GeoRegSum.NumCXVars
-            Call Reporting.CellWriter.CheckFactor(GeoRegSum.Model.Vars(GeoRegSum.NumNXVars + TC + GeoRegSum.Model.Intercept))
+            Call Reporting.CellWriter.CheckFactor(GeoRegSum.Model.Vars(GeoRegSum.NumNXVars + TC))
         Next TC
 
         ReDim GeoRegSum.Model.VLab(0 To GeoRegSum.NumVars)
