@@ -214,6 +214,7 @@ Partial Public NotInheritable Class GeoRegCode
 			' The chosen model is refitted so CurSubModel carries its full fitted state.
 			FitNewtonRaphson(RSum, _currentModel, _observations, _panelForm)
 			CurSubModel = _currentModel.Clone()
+			CurSubModel.LLBest = MaxLogLike
 			RSum.Iterations = CurSubModel.Iterations
 			RSum.LogLike = CurSubModel.LogLike
 			' When LogLike0 is not below LogLikeMax, the denominator would be zero or negative, so
