@@ -763,7 +763,7 @@ L2:
                     ' The function value is the row's coefficients times the solution. For
                     ' example, (1, 2) against (4, 1) gives 6.
                     For j As Integer = 1 To numVars
-                        functionValue += functionRows(i).Coefficients(j) * functionRows(solutionRow).Coefficients(j)
+                        If functionRows(i).Coefficients(j) <> -1.7E+308 Then functionValue += functionRows(i).Coefficients(j) * functionRows(solutionRow).Coefficients(j)
                     Next j
 
                     'Constraint Function

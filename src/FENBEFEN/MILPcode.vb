@@ -723,7 +723,7 @@ gProb_Cont:
                 Dim ObjCont As Double = 0
                 For i = 1 To NumVars
                     'put coefficients into variable i
-                    ObjCont = ObjCont + ModelRows(r).Coefficients(i) * ModelRows(SolutionRow).Coefficients(i)
+                    If ModelRows(r).Coefficients(i) <> -1.7E+308 Then ObjCont = ObjCont + ModelRows(r).Coefficients(i) * ModelRows(SolutionRow).Coefficients(i)
                 Next i
 
                 ' The label is the sheet row number joined to the relation symbol.
