@@ -732,7 +732,7 @@ gProb_Cont:
                 cellValues(3) = ValueFormatter.FormatValue(ObjCont, Labels(2))
 
                 ReportPrinter.WriteCells(cellValues(1), 0, cellValues(2), 0, cellValues(3), 0, ReportSection)
-                If rowsInSection = ReportSettings.PageLayout.PageLimit And r < RowTotals Then
+                If rowsInSection = ReportSettings.PageLayout.PageLimit And r < nRows Then
                     rowsInSection = 0
                     ReportPrinter.InsertPageBreakIfNeeded(ReportSection)
                 End If
