@@ -52,9 +52,9 @@ Partial Public NotInheritable Class MichaelisMenten
         Dim Lwr As String
         With TheFit
             If BndNum = 1 Then
-                .Bound(BndNum).Parm = "B0"
+                .Bound(BndNum).Parm = "A"
             Else
-                .Bound(BndNum).Parm = "POS INFIN"
+                .Bound(BndNum).Parm = "B"
             End If
             .Bound(BndNum).Parm0 = Trim(italS(LabRow).ParagraphValues(0))
             '--------- First do the Lower and Upper bounds
@@ -187,7 +187,7 @@ Partial Public NotInheritable Class MichaelisMenten
 			' The first unmatched name stops the loop. Parameters after it keep the bounds and
 			' start values they already had.
 			If JFail = 0 Then
-				TheFit.FPT.FormError = "Form Error: Constant " & MRBVars.BName0(M)
+				TheFit.FPT.FormError = "Form Error: Constant " & MRBVars.BName(M)
 				iFail = 1
 				Exit Sub
 			End If
