@@ -305,7 +305,7 @@ Partial Public Class OutputFrm
                 End If
                 Dim IsNum As Boolean = IsNumeric(SelectZoom)
                 If IsNum Then
-                    ZoomFactorVal = CType(SelectZoom, Integer)
+                    ZoomFactorVal = CInt(Math.Max(10.0, Math.Min(400.0, CDbl(SelectZoom))))
                 Else
                     ZoomFactorVal = 100
                 End If
