@@ -240,6 +240,7 @@ Partial Public NotInheritable Class PanelFrm
                         Exit For
                     End If
                 Next j
+                If j > _visibleFieldCount Then Exit Try
             Loop
             ' Only the slots are sorted, not the fields. The Ids therefore come back in the order
             ' given, in the slots they already held. For example, if Ids(0) is field 3 at slot 5
