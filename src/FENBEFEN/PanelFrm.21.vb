@@ -136,7 +136,7 @@ Partial Public Class PanelFrm
                             Label1(138).Text = strgg & StringTable.GetString(49370) & strLabel1 & StringTable.GetString(233980) & strResidue & StringTable.GetString(36888)
                         End If
                     Else
-                        Label1(138).Text = StringTable.GetString(339757)
+                        Label1(138).Text = strLabel1 & StringTable.GetString(233980) & strResidue & StringTable.GetString(339857)
                         Label1(121).Text = StringTable.GetString(5586)
                         ic = ic + 1
                     End If
