@@ -132,14 +132,15 @@ Partial Public NotInheritable Class PanelFrm
         FileHelper.SplitPath(tfilename, folderName, fileName)
         If FileHelper.FolderExists(folderName) Then
             ' Dummy is set by the write. Only 1 gives the first note; any other value gives the
-            ' same note as a missing folder, yet the function still returns True.
+            ' same note as a missing folder, and the function returns False.
             ButtonMetrics.WriteChunkedRecords(Dummy, 2, tfilename, NumFields, ControlDefs, ProcIdNum)
             If Dummy = 1 Then
                 NoteWriter.AppendText(RichTextBox_Notes, StringTable.GetString(341084))
+                MacroSaveTemplate = True
             Else
                 NoteWriter.AppendText(RichTextBox_Notes, StringTable.GetString(341173))
+                MacroSaveTemplate = False
             End If
-            MacroSaveTemplate = True
         Else
             NoteWriter.AppendText(RichTextBox_Notes, StringTable.GetString(341173))
             MacroSaveTemplate = False
