@@ -254,6 +254,8 @@ Partial Public NotInheritable Class PanelFrm
 			ReDim Preserve ProcSettings.Page(PanelNum).Value(ProcSettings.Page(PanelNum).NumSettings)
 			ReDim Preserve ProcSettings.Page(PanelNum).Type(ProcSettings.Page(PanelNum).NumSettings)
 		Next PanelNum
+		TextFont.Dispose()
+		mGraphics.Dispose()
 		
 		' With paging off, the two-thirds tests below never trigger a break.
 		If ReportSettings.PageLayout.PagingEnabled = 0 Then
