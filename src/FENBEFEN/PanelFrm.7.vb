@@ -72,7 +72,7 @@ Partial Public NotInheritable Class PanelFrm
                     ' 3 gets 60 for its main control, and its side buttons take 61 and 62. Rows
                     ' therefore keep their order as long as no row needs 20 or more tab stops.
                     .TabIndex = (ControlDefs(Current_Item).YLocation * Spacing)
-                    If ControlDefs(Current_Item).DisabledFlag = 1 Then .Enabled = False : .BackColor = System.Drawing.Color.FromArgb(&H8000000F)
+                    If ControlDefs(Current_Item).DisabledFlag = 1 Then .Enabled = False : .BackColor = System.Drawing.SystemColors.Control
                     LayoutPanel1(DimCount).Controls.Add(Textbox1(Current_Item))
                     AddHandler .TextChanged, AddressOf Me.TextBox_Validated
                     AddHandler .DoubleClick, AddressOf Me.OnFieldChanged
@@ -144,7 +144,7 @@ Partial Public NotInheritable Class PanelFrm
                     .TabIndex = (ControlDefs(Current_Item).YLocation * Spacing)
                     If ControlDefs(Current_Item).DisabledFlag = 1 Then
                         .Enabled = False
-                        .BackColor = System.Drawing.Color.FromArgb(&H8000000F)
+                        .BackColor = System.Drawing.SystemColors.Control
                     End If
 
                     LayoutPanel1(DimCount).Controls.Add(CheckedListbox1(Current_Item))
@@ -288,7 +288,7 @@ Partial Public NotInheritable Class PanelFrm
                     .Tag = ControlDefs(Current_Item).ButtonName
                     .TabIndex = (ControlDefs(Current_Item).YLocation * Spacing)
                     .Visible = True
-                    If ControlDefs(Current_Item).DisabledFlag = 1 Then .Enabled = False : .BackColor = System.Drawing.Color.FromArgb(&H8000000F)
+                    If ControlDefs(Current_Item).DisabledFlag = 1 Then .Enabled = False : .BackColor = System.Drawing.SystemColors.Control
                     LayoutPanel1(DimCount).Controls.Add(Combobox1(Current_Item))
 
                     AddHandler .SelectedIndexChanged, AddressOf OnComboChanged
@@ -445,7 +445,7 @@ Partial Public NotInheritable Class PanelFrm
                         .ScrollBars = ScrollBars.None
                     End If
 
-                    If ControlDefs(Current_Item).DisabledFlag = 1 Then .Enabled = False : .BackColor = System.Drawing.Color.FromArgb(&H8000000F)
+                    If ControlDefs(Current_Item).DisabledFlag = 1 Then .Enabled = False : .BackColor = System.Drawing.SystemColors.Control
                     LayoutPanel1(DimCount).Controls.Add(Textbox1(Current_Item))
 
                     AddHandler .TextChanged, AddressOf Me.OnTextboxLeave
@@ -596,7 +596,7 @@ Partial Public NotInheritable Class PanelFrm
                     .Tag = ControlDefs(Current_Item).ButtonName
                     .TabIndex = (ControlDefs(Current_Item).YLocation * Spacing)
                     .Visible = True
-                    If ControlDefs(Current_Item).DisabledFlag = 1 Then .Enabled = False : .BackColor = System.Drawing.Color.FromArgb(&H8000000F)
+                    If ControlDefs(Current_Item).DisabledFlag = 1 Then .Enabled = False : .BackColor = System.Drawing.SystemColors.Control
                     LayoutPanel1(DimCount).Controls.Add(Combobox1(Current_Item))
 
                     ' On an editable combo, TextChanged fires on each keystroke as well as on a
@@ -625,7 +625,7 @@ Partial Public NotInheritable Class PanelFrm
                     .Tag = ControlDefs(Current_Item).ButtonName
                     .Visible = True
                     .TabIndex = (ControlDefs(Current_Item).YLocation * Spacing)
-                    If ControlDefs(Current_Item).DisabledFlag = 1 Then .Enabled = False : .BackColor = System.Drawing.Color.FromArgb(&H8000000F)
+                    If ControlDefs(Current_Item).DisabledFlag = 1 Then .Enabled = False : .BackColor = System.Drawing.SystemColors.Control
                     LayoutPanel1(DimCount).Controls.Add(Textbox1(Current_Item))
 
                     AddHandler .TextChanged, AddressOf Me.OnTextBoxLeave2
@@ -742,7 +742,7 @@ Partial Public NotInheritable Class PanelFrm
                     .Tag = ControlDefs(Current_Item).ButtonName
                     .TabIndex = (ControlDefs(Current_Item).YLocation * Spacing)
                     .Visible = True
-                    If ControlDefs(Current_Item).DisabledFlag = 1 Then .Enabled = False : .BackColor = System.Drawing.Color.FromArgb(&H8000000F)
+                    If ControlDefs(Current_Item).DisabledFlag = 1 Then .Enabled = False : .BackColor = System.Drawing.SystemColors.Control
                     LayoutPanel1(DimCount).Controls.Add(Textbox1(Current_Item))
 
                     AddHandler .TextChanged, AddressOf Me.OnFieldTrimmed
@@ -764,7 +764,7 @@ Partial Public NotInheritable Class PanelFrm
                     .Tag = ControlDefs(Current_Item).ButtonName
                     .TabIndex = (ControlDefs(Current_Item).YLocation * Spacing)
                     .Visible = True
-                    If ControlDefs(Current_Item).DisabledFlag = 1 Then .Enabled = False : .BackColor = System.Drawing.Color.FromArgb(&H8000000F)
+                    If ControlDefs(Current_Item).DisabledFlag = 1 Then .Enabled = False : .BackColor = System.Drawing.SystemColors.Control
                     LayoutPanel1(DimCount).Controls.Add(Textbox1(Current_Item))
 
                     AddHandler .TextChanged, AddressOf Me.OnTextboxLeave
@@ -867,7 +867,7 @@ Partial Public NotInheritable Class PanelFrm
                     .Tag = ControlDefs(Current_Item).ButtonName
                     .Visible = True
                     .TabIndex = (ControlDefs(Current_Item).YLocation * Spacing)
-                    If ControlDefs(Current_Item).DisabledFlag = 1 Then .Enabled = False : .BackColor = System.Drawing.Color.FromArgb(&H8000000F)
+                    If ControlDefs(Current_Item).DisabledFlag = 1 Then .Enabled = False : .BackColor = System.Drawing.SystemColors.Control
                     LayoutPanel1(DimCount).Controls.Add(Textbox1(Current_Item))
 
                     AddHandler .TextChanged, AddressOf Me.OnTextboxLeave
@@ -1265,7 +1265,7 @@ Partial Public NotInheritable Class PanelFrm
                     .Tag = ControlDefs(Current_Item).ButtonName
                     .TabIndex = (ControlDefs(Current_Item).YLocation * Spacing)
                     .Visible = True
-                    If ControlDefs(Current_Item).DisabledFlag = 1 Then .Enabled = False : .BackColor = System.Drawing.Color.FromArgb(&H8000000F)
+                    If ControlDefs(Current_Item).DisabledFlag = 1 Then .Enabled = False : .BackColor = System.Drawing.SystemColors.Control
                     LayoutPanel1(DimCount).Controls.Add(Textbox1(Current_Item))
 
                     AddHandler .TextChanged, AddressOf Me.OnTextboxLeave
@@ -1529,7 +1529,7 @@ Partial Public NotInheritable Class PanelFrm
                     .Tag = ControlDefs(Current_Item).ButtonName
                     .TabIndex = (ControlDefs(Current_Item).YLocation * Spacing)
                     .Visible = True
-                    If ControlDefs(Current_Item).DisabledFlag = 1 Then .Enabled = False : .BackColor = System.Drawing.Color.FromArgb(&H8000000F)
+                    If ControlDefs(Current_Item).DisabledFlag = 1 Then .Enabled = False : .BackColor = System.Drawing.SystemColors.Control
                     LayoutPanel1(DimCount).Controls.Add(Combobox1(Current_Item))
 
                     AddHandler .TextChanged, AddressOf ComboBox_TextChanged
@@ -1584,7 +1584,7 @@ Partial Public NotInheritable Class PanelFrm
                     .Tag = ControlDefs(Current_Item).ButtonName
                     .TabIndex = (ControlDefs(Current_Item).YLocation * Spacing)
                     .Visible = True
-                    If ControlDefs(Current_Item).DisabledFlag = 1 Then .Enabled = False : .BackColor = System.Drawing.Color.FromArgb(&H8000000F)
+                    If ControlDefs(Current_Item).DisabledFlag = 1 Then .Enabled = False : .BackColor = System.Drawing.SystemColors.Control
                     LayoutPanel1(DimCount).Controls.Add(Combobox1(Current_Item))
 
                     AddHandler .TextChanged, AddressOf ComboBox_TextChanged
