@@ -123,6 +123,9 @@ Partial Public NotInheritable Class PassForm
                     RowCount = RowCount + 1
                     colLabel(RowCount, j) = StringTable.GetString(351326)
                     RowCount = RowCount + 1
+                    If RowCount - 1 > MaxRows Then
+                        MaxRows = RowCount - 1
+                    End If
 
                 Else
 
