@@ -104,9 +104,9 @@ Partial Public NotInheritable Class PassForm
                     n = StringSplitter.GetWords(.Keywords, StringTable.GetString(233992), Parts)
                     If n >= 1 Then
                         o = StringSplitter.ParseWords(.Keywords, Words)
-                        ' Space is reserved for the word count of the keyword string plus five,
-                        ' which leaves room for the two marker entries.
-                        ReDim Preserve item.Message(k + o + 5)
+                        ' Space is reserved for the word count and the part count of the keyword
+                        ' string plus five, which leaves room for the two marker entries.
+                        ReDim Preserve item.Message(k + o + n + 5)
                         If InStr(.Keywords, StringTable.GetString(351409)) > 0 Then
                             k = k + 1
                             item.Message(k) = StringTable.GetString(352901)
@@ -118,12 +118,14 @@ Partial Public NotInheritable Class PassForm
                         For j = 1 To n
                             If InStr(Parts(j), StringTable.GetString(352894)) > 0 Then
                                 o = StringSplitter.GetWords(Parts(j), StringTable.GetString(233980), Words)
+                                ReDim Preserve item.Message(item.Message.GetUpperBound(0) + o)
                                 For l = 1 To o
                                     k = k + 1
                                     item.Message(k) = Trim(Words(l))
                                 Next
                             ElseIf InStr(Parts(j), StringTable.GetString(1743)) > 0 Then
                                 o = StringSplitter.GetWords(Parts(j), StringTable.GetString(341362), Words)
+                                ReDim Preserve item.Message(item.Message.GetUpperBound(0) + o)
                                 For l = 1 To o
                                     k = k + 1
                                     item.Message(k) = Trim(Words(l))
