@@ -30,7 +30,7 @@ Namespace FENBEFEN
             ReportPrinter.WriteTitle2(StringTable.GetString(1196186), 0, _document)
             ReportPrinter.ApplyFormatting(_document, 0, 0)
             ' The hypotheses line quotes the null value twice, once after each fixed text.
-            ReportPrinter.WriteCells(StringTable.GetString(1196279) & _cellRow.UpperTailTest.NullValue & StringTable.GetString(1196304) & _cellRow.UpperTailTest.NullValue, 0, _document)
+            ReportPrinter.WriteCells(StringTable.GetString(1196279) & _cellRow.TwoSidedTest.NullValue & StringTable.GetString(1196304) & _cellRow.TwoSidedTest.NullValue, 0, _document)
             ReportPrinter.WriteBlankLine(_document)
             ReportPrinter.ApplyFormatting(_document, 1, 1)
             ' Three header rows form the column headings. Each row has seven cells, matching the
