@@ -488,7 +488,7 @@ ErrMsgx:
         p2.DataRuler = StyleSlots(4)
         ReportSettings.PageLayout.OutputWidth = 4 + NumIDs
         For iv = 1 To 6
-            p2.ColFormat(iv) = Labels(1)
+            p2.ColFormat(iv) = Labels(2)
         Next
         p2.MatFormat = 1
         p2.NumColumns = ConstrNum + 1
