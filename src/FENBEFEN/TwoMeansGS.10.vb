@@ -184,7 +184,7 @@ Partial Public NotInheritable Class TwoMeansGS
                         End If
                         ' The marker is prefixed to the information-fraction cell, so that cell's
                         ' text is longer on the marked row.
-                        _rowValues(3) = Marker & ValueFormatter.FormatValue(.InfoPropsAct(Stage), _hypoFormat)
+                        _rowValues(3) = Marker & ValueFormatter.FormatValue(.InfoPropsAct(Stage), PropsFormat)
                         Result1 = StringTable.GetString(1321688)
                         ' A stage without a statistic gets an empty decision. Crossing needs
                         ' strict inequality, so a z equal to the boundary keeps the default label.
