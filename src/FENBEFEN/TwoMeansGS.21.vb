@@ -18,9 +18,9 @@ Partial Public NotInheritable Class TwoMeansGS
         Dim Ruler As ReportTypes.RulerType
         Dim Prefix As String
 
-        ' Nothing is written at all when stage is not below _sampleCount, not even the closing
+        ' Nothing is written at all when stage is above _sampleCount, not even the closing
         ' section break.
-        If stage < _sampleCount Then
+        If stage <= _sampleCount Then
 
             ' Index 0 of the cumulative lower spending is set to zero before any rows are read, so
             ' accumulation starts from nothing ahead of look 1.
