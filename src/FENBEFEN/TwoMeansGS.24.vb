@@ -212,8 +212,9 @@ Partial Public NotInheritable Class TwoMeansGS
 
          .SDdiff = .Dif.StdDev
 
-         ' A zero standard error would divide by zero, so Z gets the sentinel instead.
-         If .SDdiff > 0 Then
+         ' A zero standard error would divide by zero, and an empty group leaves no difference,
+         ' so Z gets the sentinel instead.
+         If .SDdiff > 0 AndAlso (.M1.N >= 1) AndAlso (.M2.N >= 1) Then
             .Z = .Diff / .SDdiff
          Else
             .Z = -1.7E+308
