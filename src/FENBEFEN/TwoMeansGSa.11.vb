@@ -135,7 +135,7 @@ Partial Public NotInheritable Class TwoMeansGSa
 				_rowValues(j) = ValueFormatter.FormatValue(expected, _valueFormat)
 				If i <= lookIndex Then
 					j = j + 1
-					_rowValues(j) = ValueFormatter.FormatValue(.InfoVal(i), _notesText)
+					_rowValues(j) = ValueFormatter.FormatValue(.InfoVal(i), _valueFormat)
 				Else
 					j = j + 1
 				End If
