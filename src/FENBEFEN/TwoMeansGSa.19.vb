@@ -203,7 +203,7 @@ Partial Public NotInheritable Class TwoMeansGSa
             .SDdiff = .Dif.StdDev
             ' Z is formed only when the standard error is positive; otherwise it gets the
             ' -1.7E+308 marker. In the example, 2 / Sqrt(2.333) ≈ 1.31.
-            If .SDdiff > 0 Then
+            If .SDdiff > 0 AndAlso .Diff <> -1.7E+308 Then
                 .Z = .Diff / (.SDdiff)
             Else
                 .Z = -1.7E+308
