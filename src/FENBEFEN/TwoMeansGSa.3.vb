@@ -134,6 +134,12 @@ Partial Public NotInheritable Class TwoMeansGSa
 				Next 
 		End Select
 		
+        With _looks(0)
+            For j = 1 To NumStages
+                .Sig1Stg(j) = .Sig1K(0)
+                .Sig2Stg(j) = .Sig2K(0)
+            Next j
+        End With
 		Select Case _looks(0).SigStgType
 			Case 0
 				' Rows must be filled in ascending stage order, because for j < Stage each row
@@ -226,13 +232,6 @@ Partial Public NotInheritable Class TwoMeansGSa
 					End If
 				Next 
 		End Select
-
-        With _looks(0)
-            For j = 1 To NumStages
-                .Sig1Stg(j) = .Sig1K(0)
-                .Sig2Stg(j) = .Sig2K(0)
-            Next j
-        End With
     End Sub
 	
     Private Function CombinedInverseVariance(ByVal a As Double, ByVal b As Double, ByVal n As Double, ByVal m As Double) As Double
