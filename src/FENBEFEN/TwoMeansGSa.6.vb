@@ -41,8 +41,8 @@ Partial Public NotInheritable Class TwoMeansGSa
                     uPropK = _looks(I - 1).InfoPropsAct(j)
                     .InfoPropsAct(j) = uProp1
                     uNum1 = uProp2 - uProp1
-                    uNum2 = uProp3 - uPropK
-                    uDen1 = uProp2 - uPropK
+                    uNum2 = uPropK - uProp3
+                    uDen1 = uProp2 - uProp3
                     ' A zero denominator leaves stage j at the current look's share.
                     If uDen1 <> 0 Then .InfoPropsAct(j) += uNum1 * uNum2 / uDen1
                 Next
@@ -278,7 +278,7 @@ Partial Public NotInheritable Class TwoMeansGSa
                 If uK >= _sectionCount2 Then _numRepeats = uK
             End With
             If _numRepeats > 0 Then Exit For
-            _numRepeats = _lookLimit
+            If uK = _lookLimit Then _numRepeats = _lookLimit
         Next
         ' Every look from 0 to _sectionCount2 gets the same final stage count. It stays 0 when
         ' _lookLimit is below 1.
