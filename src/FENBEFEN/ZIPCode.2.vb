@@ -154,8 +154,6 @@ Partial Public NotInheritable Class ZIPcode
 
             For RowNum = 1 To SummaryRec.Mdl(ZIPModels.ModelCounting).NumRows.Total
 
-                SumXObs = SumXObs + Rows(RowNum).Gamma
-
                 '************** Zero Process Variables
                 XBZero = Rows(RowNum).Residual
 
@@ -201,7 +199,7 @@ Partial Public NotInheritable Class ZIPcode
                     FxPos = System.Math.Exp(Theta)
                 Else
                     Fx = 0.0#
-                    FxPos = 1.0#
+                    FxPos = 1.0E+300
                 End If
 
                 MuX = FxPos * MuXX
@@ -228,6 +226,10 @@ Partial Public NotInheritable Class ZIPcode
                         .Tolerance = -1.7E+308
                     End If
                 End With
+                ' A row whose count is the missing marker keeps the values above but adds nothing
+                ' to the weight, the likelihood, its gradient or its Hessian.
+                If log_Theta = -1.7E+308 Then Continue For
+                SumXObs = SumXObs + Rows(RowNum).Gamma
 
                 ' LL collects the logistic normaliser Gamma * log(1 + MuXX) for every row and is
                 ' subtracted from the two likelihood parts at the end.
