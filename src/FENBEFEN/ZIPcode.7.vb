@@ -45,7 +45,7 @@ Partial Public NotInheritable Class ZIPcode
 			' Without an intercept, the percent of maximum is not computed and keeps this sentinel
 			' near the lowest Double value.
 			Pct = -1.7E+308
-			If (d.Mdl(0).Intercept = 1) Then
+			If (d.Mdl(0).Intercept = 1) And (d.LogLikeMax > d.LogLike0) Then
 				' Places the model between the null and the maximum log likelihood, e.g. LogLike0
 				' -100, LogLikeMax -60, LogLike -70 gives 30/40 = 0.75.
 				Pct = (SummaryRecords(k).LogLike - d.LogLike0) / (d.LogLikeMax - d.LogLike0)
