@@ -246,15 +246,15 @@ Friend Module Algorithms
                 ' In the same way the numAdd candidates with the largest variance move to the
                 ' front, and only they are tried for addition. When numAdd equals numColumns every
                 ' candidate is already in range, so no sort is needed.
-                SortIndicesByKey(variances, candidates, firstFree, numColumns - numForced, numAdd, 1)
+                SortIndicesByKey(variances, candidates, firstFree, numColumns, numAdd, 1)
             End If
             bestGain = 1.0
             For pos = firstFree To numForced + numDelete
                 designPoint = design(pos)
-                ' CInt rounds to nearest, so this residue may be negative. It is only compared
+                ' Integer division gives a residue from 0 to numBlocks-1. It is only compared
                 ' with a candidate residue computed the same way, and a swap is evaluated only
                 ' when the two match.
-                designBlock = CInt(designPoint / numBlocks)
+                designBlock = designPoint \ numBlocks
                 designBlock = designPoint - designBlock * numBlocks
                 designVariance = variances(designPoint)
                 ' work = M^-1 xi. The stored inverse is symmetric, so reading it by row or by
@@ -274,7 +274,7 @@ Friend Module Algorithms
                 Loop
                 For i = firstFree To numForced + numAdd
                     candidatePoint = candidates(i)
-                    candidateBlock = CInt(candidatePoint / numBlocks)
+                    candidateBlock = candidatePoint \ numBlocks
                     candidateBlock = candidatePoint - candidateBlock * numBlocks
                     If designBlock = candidateBlock Then
                         cross = 0.0
@@ -348,13 +348,13 @@ Friend Module Algorithms
     End Sub
 
     ''' <summary>
-    ''' Returns a whole number from 1 to limit. CInt rounds to nearest, so 1 + limit*draw can exceed
-    ''' limit; such draws are repeated.
+    ''' Returns a whole number from 1 to limit. A draw of exactly 1 would give limit+1; such draws
+    ''' are repeated.
     ''' </summary>
     Public Function RandomIndexUpTo(ByRef limit As Integer) As Integer
         Dim value As Integer
         Do
-            value = CInt(1.0F + limit * RandomSource.NextRandom())
+            value = CInt(Int(limit * RandomSource.NextRandom())) + 1
         Loop While value > limit
         Return value
     End Function
@@ -1715,7 +1715,7 @@ Friend Module Algorithms
     ''' </summary>
     Public Sub SampleConfigurations(ByRef state As ModelState, ByRef inverse() As Double, ByRef model(,) As Double, ByRef numColumns As Integer, ByRef determinant As Double, ByRef variances() As Double, ByRef design() As Integer, ByRef candidates() As Integer, ByRef numRuns As Integer, ByRef blockCounts() As Integer)
         Dim attempts As Integer, k As Integer, range As Integer, numRandom As Integer, point As Integer, block As Integer, numSelected As Integer, first As Integer
-        Dim half As Integer = CInt(state.NumParameters / 2.0)
+        Dim half As Integer = Math.Max(1, CInt(state.NumParameters / 2.0))
 
         numRandom = RandomIndexUpTo(half)
         numSelected = state.NumForced
@@ -1727,14 +1727,15 @@ Friend Module Algorithms
                 If state.NumBlocks = 1 Then
                     Exit Do
                 End If
-                ' Block of a candidate from its position after the forced ones; a residue of 0
-                ' means the last block. Example with 3 blocks: positions 1, 2, 3, 4 map to blocks
-                ' 1, 2, 3, 1.
-                block = (point - state.NumForced) Mod state.NumBlocks
+                ' Block of a candidate from its position after the forced ones, cycling over the
+                ' blocks after the forced blocks; a residue of 0 means the last block. Example
+                ' with 3 blocks and none forced: positions 1, 2, 3, 4 map to blocks 1, 2, 3, 1.
+                block = (point - state.NumForced) Mod (state.NumBlocks - state.NumForcedBlocks)
                 If block <= 0 Then
-                    block = state.NumBlocks
+                    block = state.NumBlocks - state.NumForcedBlocks
                 End If
-                If blockCounts(block) <> 0 Then
+                block = block + state.NumForcedBlocks
+                If blockCounts(block) > 0 Then
                     Exit Do
                 End If
                 ' After 100 draws the last point drawn is used even if its block quota is spent.
@@ -1752,7 +1753,7 @@ Friend Module Algorithms
                 ' One descending pass brings the candidate with the largest variance to position
                 ' first. Adding that candidate multiplies the determinant by 1+d, the most of any
                 ' candidate.
-                SortIndicesByKey(variances, candidates, first, range, 1, 1)
+                SortIndicesByKey(variances, candidates, first, numColumns, 1, 1)
                 If first > UBound(candidates, 1) Then
                     ReDim Preserve candidates(first + 500)
                 End If
@@ -1760,11 +1761,12 @@ Friend Module Algorithms
                 If state.NumBlocks = 1 Then
                     Exit Do
                 End If
-                block = (point - state.NumForced) Mod state.NumBlocks
+                block = (point - state.NumForced) Mod (state.NumBlocks - state.NumForcedBlocks)
                 If block <= 0 Then
-                    block = state.NumBlocks
+                    block = state.NumBlocks - state.NumForcedBlocks
                 End If
-                If blockCounts(block) <> 0 Then
+                block = block + state.NumForcedBlocks
+                If blockCounts(block) > 0 Then
                     blockCounts(block) = blockCounts(block) - 1
                     Exit Do
                 End If
@@ -2011,7 +2013,7 @@ Friend Module Algorithms
                 ' exchanged or recorded.
                 If determinant > 1.0E-32 Then
                     MultiplyQuadraticForm(state.NumParameters, variances, model, inverse, numColumns)
-                    ExchangeDesignPoints(variances, inverse, model, numColumns, state.NumParameters, matrixSize, determinant, state.NumRuns, design, candidateList, state.NumForced, state.DeletionCount, state.AdditionCount, state.NumBlocks, colIndex, rowIndex)
+                    ExchangeDesignPoints(variances, inverse, model, numColumns, state.NumParameters, matrixSize, determinant, state.NumRuns, design, candidateList, state.NumForced, state.DeletionCount, state.AdditionCount, state.NumBlocks - state.NumForcedBlocks, colIndex, rowIndex)
                     AccumulateCrossProducts(state.NumRuns, state.NumParameters, matrixSize, model, inverse, design)
                     InvertWithDeterminant(inverse, state.NumParameters, matrixSize, determinant, rowIndex, colIndex)
                     ' Because of >=, a later start with an equal determinant replaces the stored
