@@ -463,6 +463,7 @@ Partial Module AnalysisHelpers
         ogt.Summary.Slot15 = vx
         ogt.Summary.Slot16 = vx
         ogt.Summary.Slot17 = vx
+        ogt.Summary.Slot18 = vx
         ogt.Summary.Slot19 = vx
         ogt.Summary.Slot20 = vx
         ogt.Summary.Slot21 = vx
