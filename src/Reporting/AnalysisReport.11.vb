@@ -54,12 +54,12 @@ Partial Friend NotInheritable Class AnalysisReport
 				_rowValues(4) = ValueFormatter.FormatValue(Lambda, SubtitleText)
 				_rowValues(5) = ValueFormatter.FormatValue(LogLikeChange, SubtitleText)
 				ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), Alignment, _rowValues(4), Alignment, _rowValues(5), Alignment, HeTestKind)
-				' The page resets once PageLimit rows are written, and the table always ends with
-				' a blank line.
-				If Lag = ReportSettings.PageLayout.PageLimit Or ItemIndex = Parameters2.maxTerms Then
-					Lag = 0
-					ReportPrinter.WriteBlankLine(HeTestKind)
-				End If
+			End If
+			' The page resets once PageLimit rows are written, and the table always ends with
+			' a blank line.
+			If Lag = ReportSettings.PageLayout.PageLimit Or ItemIndex = Parameters2.maxTerms Then
+				Lag = 0
+				ReportPrinter.WriteBlankLine(HeTestKind)
 			End If
 		Next
 	End Sub

@@ -167,12 +167,12 @@ Partial Friend NotInheritable Class BestSubsetSelector
                 RawValues(4) = ValueFormatter.FormatValue(ChiSquare, NoteText)
                 RawValues(5) = ValueFormatter.FormatValue(StandardError, NoteText)
                 ReportPrinter.Invoke(RawValues(1), 0, RawValues(2), 0, RawValues(3), DefaultIndex, RawValues(4), DefaultIndex, RawValues(5), DefaultIndex, Report)
-                ' Ends the page when it fills or on the last solution. Resetting the count
-                ' reprints the headings for the next row.
-                If _linesOnPage = ReportSettings.PageLayout.PageLimit Or Width = Data.NumSolutions Then
-                    _linesOnPage = 0
-                    ReportPrinter.WriteBlankLine(Report)
-                End If
+            End If
+            ' Ends the page when it fills or on the last solution. Resetting the count
+            ' reprints the headings for the next row.
+            If _linesOnPage = ReportSettings.PageLayout.PageLimit Or (Width = Data.NumSolutions And _linesOnPage > 0) Then
+                _linesOnPage = 0
+                ReportPrinter.WriteBlankLine(Report)
             End If
             Width = Width + 1
         Loop
