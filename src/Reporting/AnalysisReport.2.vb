@@ -221,7 +221,7 @@ Partial Friend NotInheritable Class AnalysisReport
 			If ItemIndex = Parameters2.targetVarIndex Then
 				Readings(ItemIndex).InternalType = FENBEFEN.Enums._InternalType.TextOrNumeric
 			End If
-			If ItemIndex > Parameters2.numYVars And ItemIndex <= Parameters2.ReportData.NumXVars + Parameters2.numZVars Then
+			If ItemIndex > Parameters2.numYVars And ItemIndex <= Parameters2.ReportData.NumXVars Then
 				Readings(ItemIndex).InternalType = FENBEFEN.Enums._InternalType.TextOrNumeric
 			End If
 			' Flag ends as the largest VarNo among all model variables.
