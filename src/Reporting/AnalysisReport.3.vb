@@ -240,6 +240,9 @@ Namespace Reporting
                             GroupScores(ObsIndex) = VarianceValue + ObsIndex
                         End If
                     Else
+                        For xIndex = 1 To Parameters2.numZVars
+                            .CI(xIndex) = Parameters2.ReportData.Cat(xIndex).CIS(.CI(xIndex))
+                        Next xIndex
                         GroupScores(ObsIndex) = VarianceValue + ObsIndex
                     End If
                     For xIndex = 1 To Parameters2.numYVars

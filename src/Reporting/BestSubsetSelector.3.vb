@@ -213,6 +213,9 @@ Partial Friend NotInheritable Class BestSubsetSelector
                         Predictions(DisplayHeight) = VarianceValue + DisplayHeight
                     End If
                 Else
+                    For Width = 1 To Data.CatVarCount
+                        .CI(Width) = Data.ReportData.Cat(Width).CIS(.CI(Width))
+                    Next
                     Predictions(DisplayHeight) = VarianceValue + DisplayHeight
                 End If
                 For Width = 1 To Data.XVarCount
