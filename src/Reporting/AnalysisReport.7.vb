@@ -65,7 +65,11 @@ Namespace Reporting
                 End If
                 ReportPrinter.WriteRow(_rowLabels(ColumnWidth), 0, Parameters2.Weights(ColumnWidth), 0, Parameters2.Counts(ColumnWidth), 0, _rowValues(1), 0, _rowValues(4), 0, _rowValues(2), 0, _rowValues(3), 0, HeTestKind)
             Next
-            _rowValues(3) = ValueFormatter.FormatValue(100 * Dispersion / Parameters2.Weights(0), FileName)
+            If Parameters2.Weights(0) > 0 Then
+                _rowValues(3) = ValueFormatter.FormatValue(100 * Dispersion / Parameters2.Weights(0), FileName)
+            Else
+                _rowValues(3) = ""
+            End If
             ' The total row uses the index-0 totals and leaves the proportion, ratio and
             ' squared-correlation cells empty.
             ReportPrinter.WriteRow(StringTable.GetString(553682), 0, Parameters2.Weights(0), 0, Parameters2.Counts(0), 0, "", 0, "", 0, "", 0, _rowValues(3), 0, HeTestKind)

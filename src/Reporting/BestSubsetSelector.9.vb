@@ -46,7 +46,11 @@ Friend NotInheritable Partial Class BestSubsetSelector
         Next CategoryIndex
         ' Index 0 of Weights and Counts feeds the total row, while groups use indexes 1 to
         ' GroupCount.
-        Caption = ValueFormatter.FormatValue(100 * ClassifiedSum / Data.Weights(0), ErrorMessage)
+        If Data.Weights(0) > 0 Then
+            Caption = ValueFormatter.FormatValue(100 * ClassifiedSum / Data.Weights(0), ErrorMessage)
+        Else
+            Caption = ""
+        End If
         ReportPrinter.Invoke(StringTable.GetString(553682), 0, Data.Weights(0), 0, Data.Counts(0), 0, "", 0, "", 0, Caption, 0, Report)
         ReportPrinter.WriteBlankLine(Report)
     End Sub
