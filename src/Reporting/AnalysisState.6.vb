@@ -107,7 +107,7 @@ Partial Friend NotInheritable Class AnalysisState
             End If
             ' LogLike0 is the log-likelihood at the starting coefficients, taken before any Newton
             ' step.
-            If Model.Iterations = 1 Then
+            If Model.Iterations = 1 AndAlso state = 0 Then
                 Model.LogLike0 = Model.LogLike
             End If
             ' FPP is copied into Var and inverted there, which leaves FPP itself unchanged for the

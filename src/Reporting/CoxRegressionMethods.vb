@@ -259,7 +259,7 @@ Module CoxRegressionMethods
             If project.NullModelFlag <> 0 And model.NumActiveXs = 0 Then Return
 
             ' The log-likelihood at the starting betas is kept for comparison with the final fit.
-            If model.Iterations = 1 Then model.LogLike0 = model.LogLike
+            If model.Iterations = 1 AndAlso state = 0 Then model.LogLike0 = model.LogLike
 
             ReDim model.Var(model.NumActiveXs, model.NumActiveXs)
 
