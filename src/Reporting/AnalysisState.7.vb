@@ -108,7 +108,7 @@ Namespace Reporting
                     'Long names go on a line of their own
                     If Len(_rowValues(1)) > _model.NameWidth Then
                         ReportPrinter.WriteCells(_rowValues(1), 0, Heterogeneity)
-                        ReportPrinter.WriteRow("", 0, _rowValues(2), 0, _rowValues(3), IterationLimit, _rowValues(4), IterationLimit, _rowValues(5), IterationLimit, _rowValues(6), IterationLimit, _rowValues(7), IterationLimit, Heterogeneity)
+                        ReportPrinter.WriteRow("", 0, _rowValues(2), IterationLimit, _rowValues(3), IterationLimit, _rowValues(4), IterationLimit, _rowValues(5), IterationLimit, _rowValues(6), IterationLimit, _rowValues(7), IterationLimit, Heterogeneity)
                     Else
                         ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), IterationLimit, _rowValues(3), IterationLimit, _rowValues(4), IterationLimit, _rowValues(5), IterationLimit, _rowValues(6), IterationLimit, _rowValues(7), IterationLimit, Heterogeneity)
                     End If
