@@ -170,7 +170,7 @@ Partial Friend NotInheritable Class AnalysisState
                 UpperLimit = Fraction
                 ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), IterationLimit, _rowValues(3), IterationLimit, _rowValues(4), IterationLimit, _rowValues(5), IterationLimit, Heterogeneity)
 
-                If Iterations = ReportSettings.PageLayout.PageLimit Or I = _coxModel.NumActiveXs Then Iterations = 0
+                If Iterations = ReportSettings.PageLayout.PageLimit Or I = _model.NumSteps Then Iterations = 0
             End If
         Next I
         ReportPrinter.WriteSectionBreaks(Heterogeneity)
