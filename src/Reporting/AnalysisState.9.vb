@@ -97,7 +97,7 @@ Partial Friend NotInheritable Class AnalysisState
                 ElseIf _coxModel.B(j) < 700 Then
                     _expValue = Exp(_coxModel.B(j))
                 Else
-                    _expValue = -1.7E+308
+                    _expValue = 1.7E+308
                 End If
                 ' Hazard ratios of 10000 or more are printed as a fixed string rather than a
                 ' number.

@@ -53,7 +53,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
             ElseIf _model.B(_currentIndex) < 700 Then
                 _expBase = Math.Exp(_model.B(_currentIndex))
             Else
-                _expBase = -1.7E+308
+                _expBase = 1.7E+308
             End If
             ' Ratios of 10000 or more print a fixed text instead of a number.
             If _expBase < 10000 Then

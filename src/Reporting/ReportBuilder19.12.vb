@@ -45,7 +45,7 @@ Partial Friend NotInheritable Class ReportBuilder19
             ElseIf _model.B(_rowIndex2) < 700.0# Then
                 _expValue = Math.Exp(_model.B(_rowIndex2))
             Else
-                _expValue = -1.7E+308
+                _expValue = 1.7E+308
             End If
             ' A risk ratio of 10000 or more prints a fixed string instead of a number.
             If (_expValue < 10000.0#) Then

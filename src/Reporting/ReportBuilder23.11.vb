@@ -57,7 +57,7 @@ Partial Friend NotInheritable Class ReportBuilder23
 			ElseIf _coxModel.B(_currentX) < 700 Then 
 				_expEstimate = System.Math.Exp(_coxModel.B(_currentX))
 			Else
-				_expEstimate = -1.7E+308
+				_expEstimate = 1.7E+308
 			End If
 			' Values of 10000 or more print as fixed text instead of a number.
 			If _expEstimate < 10000 Then
