@@ -74,9 +74,11 @@ Partial Friend NotInheritable Class AnalysisState2
                                     _sheet)
                 End If
             End If
-            ' The counter advances on every pass, including summary passes where nothing was
-            ' printed for items other than 0.
-            _rowsWritten += 1
+            ' The counter advances only on passes that printed a row; summary passes print
+            ' nothing for items other than 0.
+            If _showDetails OrElse (_itemIndex = 0) Then
+                _rowsWritten += 1
+            End If
 
             ' A page break is only possible while IterationCount < _sampleCount, so the last two
             ' passes never start a page and their rows may run past PageLimit.
