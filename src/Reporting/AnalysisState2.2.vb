@@ -70,15 +70,15 @@ Partial Friend NotInheritable Class AnalysisState2
             If AnchorColumn = 1 Then
                 UpperBound = CDbl(ExtraSettings(90).Values(0))
                 ' The stored number is an OLE date, and the limit counts as set only when it
-                ' converts to a valid date.
-                If IsDate(Date.FromOADate(UpperBound)) Then
+                ' is not zero and converts to a valid date.
+                If UpperBound <> 0 AndAlso IsValidOADate(UpperBound) Then
                     LagCount = 1
                     Quantile = UpperBound
                 End If
             End If
             If AnchorOffset = 1 Then
                 Confidence = CDbl(ExtraSettings(91).Values(0))
-                If IsDate(Date.FromOADate(Confidence)) Then
+                If Confidence <> 0 AndAlso IsValidOADate(Confidence) Then
                     ResampleCount = 1
                     Weight = Confidence
                 End If
@@ -91,7 +91,7 @@ Partial Friend NotInheritable Class AnalysisState2
                     Ratio = MathHelper.ReadDouble(ExtraSettings(94).Values(0))
                     If Ratio <> 0 Then
                         Threshold = CDbl(ExtraSettings(93).Values(0))
-                        If IsDate(Date.FromOADate(Threshold)) Then
+                        If IsValidOADate(Threshold) Then
                             ScaleFactor = Threshold
                         Else
                             RowCount = 0
@@ -228,11 +228,11 @@ Partial Friend NotInheritable Class AnalysisState2
                 LoadChartFields()
 
                 Calc1()
-                ' A calculation error on the last group ends the run through ShowMessage without
-                ' writing the report. On earlier groups the error is shown and cleared, and the
+                ' A calculation error with a single group ends the run through ShowMessage without
+                ' writing the report. With several groups the error is shown and cleared, and the
                 ' loop goes on.
                 If Len(StatusText) > 0 Then
-                    If ItemValue = _pageNumber Then GoTo ShowMessage
+                    If _pageNumber = 1 Then GoTo ShowMessage
                     Cursor.Current = Cursors.Default
                     MsgBox(StatusText)
                     StatusText = ""
@@ -276,5 +276,9 @@ ShowMessage:
         Cursor.Current = Cursors.Default
         MsgBox(StatusText)
     End Sub
+
+    Private Shared Function IsValidOADate(ByVal Value As Double) As Boolean
+        Return Value > -657435.0 AndAlso Value < 2958466.0
+    End Function
 End Class
 End Namespace

@@ -212,9 +212,9 @@ Partial Friend NotInheritable Class ReportBuilder21
             'Start Date
             If (_maxRecord = 1) Then
                 _weightFactor = CDbl(_sectionItems(122).ParagraphValues(0))
-                ' These option values are OLE Automation date serial numbers. DateTime.FromOADate
-                ' throws for numbers outside the range it supports.
-                If IsDate(DateTime.FromOADate(_weightFactor)) Then
+                ' These option values are OLE Automation date serial numbers. A limit counts as
+                ' set only when it is not zero and lies in the range DateTime.FromOADate supports.
+                If _weightFactor <> 0 AndAlso _weightFactor > -657435.0 AndAlso _weightFactor < 2958466.0 Then
                     _partitionCount = (1)
                     _meanValue = _weightFactor
                 End If
@@ -222,13 +222,13 @@ Partial Friend NotInheritable Class ReportBuilder21
             'End Date
             If (_lastUpdateStamp = 1) Then
                 _temperature = CDbl(_sectionItems(124).ParagraphValues(0))
-                If IsDate(DateTime.FromOADate(_temperature)) Then
+                If _temperature <> 0 AndAlso _temperature > -657435.0 AndAlso _temperature < 2958466.0 Then
                     _sectionRowCount = (1)
                     _deviation = _temperature
                 End If
             End If
             _minX = CDbl(_sectionItems(24).ParagraphValues(0))
-            If IsDate(DateTime.FromOADate(_minX)) Then
+            If _minX > -657435.0 AndAlso _minX < 2958466.0 Then
                 DateValue = _minX
                 ' The date variable can be added as a weighted column only when ReportMode is not
                 ' 1. Otherwise UseDateColumn stays 0.
@@ -244,7 +244,7 @@ Partial Friend NotInheritable Class ReportBuilder21
             If (TitleEnabled = 1) Then
                 _minStress = MathHelper.ReadDouble(_sectionItems(22).ParagraphValues(0))
                 If Not (_minStress = 0.0) Then
-                    If IsDate(DateTime.FromOADate(_minX)) Then
+                    If _minX > -657435.0 AndAlso _minX < 2958466.0 Then
                         DateValue = _minX
                     Else
                         TitleEnabled = (0)
