@@ -195,9 +195,9 @@ Namespace Reporting
             ' 2·1·sumTerm/8 and df2 = 8/(3·sumTerm); sumTerm 0.2 gives a correction of 1.05 and
             ' df2 ≈ 13.33.
             correction = 1 + 2.0 * (SampleIndices(1) - 2) * sumTerm / (SampleIndices(1) * SampleIndices(1) - 1)
-            ' Guards the division by the correction. When it is zero, the statistic, df2 and
-            ' p-value all get -1.7E+308 instead of being computed.
-            If correction <> 0 Then
+            ' Guards the division by the correction. When it is zero or no group received a
+            ' weight, the statistic, df2 and p-value all get -1.7E+308 instead of being computed.
+            If correction <> 0 AndAlso weightTotal > 0 Then
                 statistic = numerator / correction
                 df2 = (SampleIndices(1) ^ 2 - 1) / (3 * sumTerm)
                 ' Upper-tail p-value of the statistic against df1 and df2.
@@ -213,7 +213,9 @@ Namespace Reporting
             _rowValues(3) = ValueFormatter.FormatValue(df2, AppraisalFormat.TestStats)
             _rowValues(4) = ValueFormatter.FormatValue(statistic, AppraisalFormat.TestStats)
             _rowValues(5) = ValueFormatter.FormatValue(pValue, AppraisalFormat.PVals)
-            If pValue < SignificanceLevel Then
+            If pValue = -1.7E+308 Then
+                _rowValues(6) = ""
+            ElseIf pValue < SignificanceLevel Then
                 _rowValues(6) = StringTable.GetString(1299888)
             Else
                 _rowValues(6) = StringTable.GetString(1299949)
