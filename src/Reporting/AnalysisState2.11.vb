@@ -74,7 +74,7 @@ Partial Friend NotInheritable Class AnalysisState2
             ElseIf _itemIndex = 0 Then
                 ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _decimalPlaces, _rowValues(3), _decimalPlaces, _rowValues(4), _decimalPlaces, _rowValues(5), _decimalPlaces, _rowValues(6), _decimalPlaces, _rowValues(7), _decimalPlaces, _rowValues(8), _decimalPlaces, _rowValues(9), _decimalPlaces, _rowValues(10), _decimalPlaces, _rowValues(11), _decimalPlaces, _sheet)
             End If
-            _rowsWritten = _rowsWritten + 1
+            If _showDetails OrElse _itemIndex = 0 Then _rowsWritten = _rowsWritten + 1
             If _rowsWritten > ReportSettings.PageLayout.PageLimit Then
                 ' A new heading is not started for the final passes, so a heading is never left
                 ' without rows beneath it.

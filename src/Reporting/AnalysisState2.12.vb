@@ -53,9 +53,9 @@ Partial Friend NotInheritable Class AnalysisState2
                 End If
             End If
 
-            ' This counts a line on every pass, even when no row was printed because _showDetails
-            ' is off and _itemIndex is not 0.
-            _rowsWritten += 1
+            ' This counts a line only on passes that printed a row, so not when _showDetails is
+            ' off and _itemIndex is not 0.
+            If _showDetails OrElse _itemIndex = 0 Then _rowsWritten += 1
 
             ' _rowsWritten starts at 13 for the header lines, and the test is "greater than", so a
             ' PageLimit of 60 gives 48 rows before a new header (13 + 48 = 61). No new header is

@@ -53,9 +53,9 @@ Partial Friend NotInheritable Class AnalysisState2
             ElseIf _itemIndex = 0 Then
                 ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), _decimalPlaces, _rowValues(3), _decimalPlaces, _rowValues(4), _decimalPlaces, _rowValues(5), 0, _sheet)
             End If
-            ' The counter advances on every pass, even when no row is printed because _showDetails
-            ' is off.
-            _rowsWritten += 1
+            ' The counter advances only on passes that print a row, not when _showDetails is off
+            ' and _itemIndex is not 0.
+            If _showDetails OrElse _itemIndex = 0 Then _rowsWritten += 1
             If _rowsWritten > ReportSettings.PageLayout.PageLimit Then
                 ' No new heading is written near the end of the loop. With _sampleCount = 5,
                 ' passes 1 to 4 can break the page but passes 5 and 6 cannot.
@@ -163,7 +163,7 @@ Partial Friend NotInheritable Class AnalysisState2
             End If
 
 
-            _rowsWritten += 1
+            If _showDetails OrElse _itemIndex = 0 Then _rowsWritten += 1
             If _rowsWritten > ReportSettings.PageLayout.PageLimit Then
                 If IterationCount < _sampleCount Then
                     ' The heading is repeated on each new page, and the counter is reset to the

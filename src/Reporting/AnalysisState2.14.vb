@@ -58,14 +58,14 @@ Partial Friend NotInheritable Class AnalysisState2
                     _rowsWritten = _rowsWritten + 1
                 End If
             End If
-            ' With details off, only the row for item 0 is printed. The counter below still
-            ' advances on every pass.
+            ' With details off, only the row for item 0 is printed, and only then does the counter
+            ' below advance.
             If _showDetails Then
                 ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _decimalPlaces, _rowValues(3), _decimalPlaces, _rowValues(4), _decimalPlaces, _rowValues(5), _decimalPlaces, _rowValues(6), _decimalPlaces, _rowValues(7), _decimalPlaces, _rowValues(8), _decimalPlaces, _sheet)
             Else
                 If _itemIndex = 0 Then ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _decimalPlaces, _rowValues(3), _decimalPlaces, _rowValues(4), _decimalPlaces, _rowValues(5), _decimalPlaces, _rowValues(6), _decimalPlaces, _rowValues(7), _decimalPlaces, _rowValues(8), _decimalPlaces, _sheet)
             End If
-            _rowsWritten = _rowsWritten + 1
+            If _showDetails OrElse _itemIndex = 0 Then _rowsWritten = _rowsWritten + 1
             If _rowsWritten > ReportSettings.PageLayout.PageLimit Then
                 ' The header is repeated only while IterationCount < _sampleCount, so the last two
                 ' passes never start a new page, even past PageLimit.

@@ -64,8 +64,8 @@ Partial Friend NotInheritable Class AnalysisState2
                                            _rowValues(5), _decimalPlaces, _rowValues(6), _decimalPlaces, _rowValues(7), _decimalPlaces, _rowValues(8), _decimalPlaces, _sheet)
                 End If
             End If
-            ' This counts every pass, whether or not a row was written above.
-            _rowsWritten = _rowsWritten + 1
+            ' This counts only the passes that wrote a row above.
+            If _showDetails OrElse _itemIndex = 0 Then _rowsWritten = _rowsWritten + 1
             ' A new header is written only while IterationCount < _sampleCount, so the last two
             ' passes never start a page that would have no rows under it.
             If _rowsWritten > ReportSettings.PageLayout.PageLimit AndAlso IterationCount < _sampleCount Then

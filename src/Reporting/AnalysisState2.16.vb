@@ -97,8 +97,9 @@ Partial Friend NotInheritable Class AnalysisState2
                 'This is just the header
                 ReportPrinter.WriteColoredValues(_rowValues(1), 0, ColTypeC(1), _rowValues(2), _decimalPlaces, ColTypeC(2), _rowValues(3), _decimalPlaces, ColTypeC(3), _rowValues(4), _decimalPlaces, ColTypeC(4), _rowValues(5), _decimalPlaces, ColTypeC(5), _rowValues(6), _decimalPlaces, ColTypeC(6), _rowValues(7), _decimalPlaces, ColTypeC(7), _rowValues(8), _decimalPlaces, ColTypeC(8), _rowValues(9), _decimalPlaces, ColTypeC(9), _rowValues(10), _decimalPlaces, ColTypeC(10), _rowValues(11), _decimalPlaces, ColTypeC(11), _sheet)
             End If
-            ' This counts every pass, even when the summary mode printed nothing.
-            _rowsWritten += 1
+            ' This counts only the passes that printed a row, not those where the summary mode
+            ' printed nothing.
+            If _showDetails OrElse _itemIndex = 0 Then _rowsWritten += 1
             ' The check fails once IterationCount reaches _sampleCount, so the last two passes
             ' never start a page.
             If _rowsWritten > ReportSettings.PageLayout.PageLimit AndAlso IterationCount < _sampleCount Then

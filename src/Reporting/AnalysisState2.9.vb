@@ -78,8 +78,8 @@ Partial Friend NotInheritable Class AnalysisState2
                 ReportPrinter.WriteBlankLine(_sheet)
                 _rowsWritten = _rowsWritten + 1
             End If
-            ' Without details only the first row prints, yet _rowsWritten still rises on every
-            ' pass.
+            ' Without details only the first row prints, and _rowsWritten rises only for rows
+            ' that print.
             If _showDetails Then
                 ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _decimalPlaces, _
                   _rowValues(3), _decimalPlaces, _rowValues(4), _decimalPlaces, _
@@ -95,7 +95,7 @@ Partial Friend NotInheritable Class AnalysisState2
                   _rowValues(9), _decimalPlaces, _rowValues(10), _decimalPlaces, _
                   _rowValues(11), _decimalPlaces, _sheet)
             End If
-            _rowsWritten = _rowsWritten + 1
+            If _showDetails OrElse _itemIndex = 0 Then _rowsWritten = _rowsWritten + 1
             ' No break is made on the final passes, so a page never starts with nothing on it.
             If _rowsWritten > ReportSettings.PageLayout.PageLimit AndAlso IterationCount < _sampleCount Then
                 Call BuildSecondPage()
