@@ -133,7 +133,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
         Report.FirstSectionTitle = 1
         Width = 1
         Do While Width <= Data.NumSolutions
-            If _linesOnPage = 0 Then
+            If _linesOnPage = 0 And SummaryRows(Width).NumXs > 0 Then
                 Report.TitleRuler = Rulers(1)
                 ReportPrinter.WriteTitleBlock(Report)
                 ProgressReporter.DoEvents2()
@@ -145,13 +145,13 @@ Partial Friend NotInheritable Class BestSubsetSelector
                 ReportPrinter.Invoke(StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, StringTable.GetString(843034), 0, StringTable.GetString(340963), 0, StringTable.GetString(247822), 0, Report)
                 ReportPrinter.ApplyFormatting(Report, 0, 0)
             End If
-            _linesOnPage = _linesOnPage + 1
             ' Slot 0 is unused, and slots 1 to 5 match the five heading columns.
             ReDim RawValues(5)
             RawValues(1) = SummaryRows(Width).NumTerms
             RawValues(2) = SummaryRows(Width).NumXs
             ' Solutions with NumXs of 0 or less print no row.
             If SummaryRows(Width).NumXs > 0 Then
+                _linesOnPage = _linesOnPage + 1
                 RawValues(3) = ValueFormatter.FormatValue(SummaryRows(Width).LogLike, LabelX)
                 ' Scales LogLike into the MinChi2 to MaxChi2 range. For example, LogLike 30 with
                 ' Min 10 and Max 50 gives 0.5. Values at or below MinChi2 show as 0.
