@@ -164,7 +164,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
             Values(Width) = CType(Data.ReportData.Vars(Width).Var.Clone(), DataTypes.ValueType)
             ' The response slot is always treated as TextOrNumeric.
             If Width = Data.NAllVD1 Then Values(Width).InternalType = FENBEFEN.Enums._InternalType.TextOrNumeric
-            If Width > Data.NXVars And Width <= Data.ReportData.NumXVars + Data.NumX2Vars Then Values(Width).InternalType = FENBEFEN.Enums._InternalType.TextOrNumeric
+            If Width > Data.NXVars And Width <= Data.ReportData.NumXVars Then Values(Width).InternalType = FENBEFEN.Enums._InternalType.TextOrNumeric
             ' IterationLimit ends as the highest VarNo among all model variables.
             If IterationLimit < Data.ReportData.Vars(Width).Var.VarNo Then
                 IterationLimit = Data.ReportData.Vars(Width).Var.VarNo
