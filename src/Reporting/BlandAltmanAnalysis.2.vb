@@ -226,10 +226,10 @@ PassRow:
                 ' Each variance component adds its square over its own degrees of freedom. The sum
                 ' is scaled by z²/(2·Sigma2_d) to give the variance of the limit.
                 Z = _analysis.D.MSSIa * _analysis.D.MSSIa / (_analysis.D.Count - 1)
-                ' Only Count > 1 is guarded. Nobs - Count is assumed to be nonzero whenever Mh is
-                ' nonzero.
-                If _analysis.X.Mh <> 0 Then Z = Z + (((1 - 1 / _analysis.X.Mh) * _analysis.X.MSSR) ^ 2) / (_analysis.X.Nobs - _analysis.D.Count)
-                If _analysis.Y.Mh <> 0 Then Z = Z + (((1 - 1 / _analysis.Y.Mh) * _analysis.Y.MSSR) ^ 2) / (_analysis.Y.Nobs - _analysis.D.Count)
+                ' A within-subject term is added only when Mh is nonzero and Nobs - Count is
+                ' positive.
+                If _analysis.X.Mh <> 0 AndAlso _analysis.X.Nobs - _analysis.D.Count > 0 Then Z = Z + (((1 - 1 / _analysis.X.Mh) * _analysis.X.MSSR) ^ 2) / (_analysis.X.Nobs - _analysis.D.Count)
+                If _analysis.Y.Mh <> 0 AndAlso _analysis.Y.Nobs - _analysis.D.Count > 0 Then Z = Z + (((1 - 1 / _analysis.Y.Mh) * _analysis.Y.MSSR) ^ 2) / (_analysis.Y.Nobs - _analysis.D.Count)
                 Z = Z * _analysis.D.ZCIAlpha * _analysis.D.ZCIAlpha / (2 * _analysis.D.Sigma2_d)
                 _analysis.D.Var_LoA = _analysis.D.Var_LoA + Z
                 '       LCL, UCL
@@ -247,8 +247,9 @@ PassRow:
                     ' assignments matters.
                     St = .Sigma2_d : Mb = .MSSIa : SbX = _analysis.X.MSSR : SbY = _analysis.Y.MSSR
                     MhX = _analysis.X.Mh : MhY = _analysis.Y.Mh : n = .Count : N1 = _analysis.X.Nobs : N2 = _analysis.Y.Nobs
-                    B = NormalDistribution.ChiSquareQuantile(1 - _analysis.CIAlpha / 2, N1 - n) : A = NormalDistribution.ChiSquareQuantile(_analysis.CIAlpha / 2, N1 - n)
-                    F = NormalDistribution.ChiSquareQuantile(1 - _analysis.CIAlpha / 2, N2 - n) : E = NormalDistribution.ChiSquareQuantile(_analysis.CIAlpha / 2, N2 - n)
+                    ' With one reading per subject N - n is zero, and 1 avoids an invalid quantile.
+                    If N1 - n > 0 Then B = NormalDistribution.ChiSquareQuantile(1 - _analysis.CIAlpha / 2, N1 - n) : A = NormalDistribution.ChiSquareQuantile(_analysis.CIAlpha / 2, N1 - n) Else B = 1 : A = 1
+                    If N2 - n > 0 Then F = NormalDistribution.ChiSquareQuantile(1 - _analysis.CIAlpha / 2, N2 - n) : E = NormalDistribution.ChiSquareQuantile(_analysis.CIAlpha / 2, N2 - n) Else F = 1 : E = 1
                     D = NormalDistribution.ChiSquareQuantile(1 - _analysis.CIAlpha / 2, n - 1) : C = NormalDistribution.ChiSquareQuantile(_analysis.CIAlpha / 2, n - 1)
                     ' Each of k, L and M is one variance component scaled by its chi-square bound.
                     ' Combining them as a root sum of squares gives y6, a lower bound on Sigma2_d.
