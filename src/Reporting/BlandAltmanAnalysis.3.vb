@@ -581,10 +581,15 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
 				' F is the harmonic mean of the readings per subject. For 2, 3 and 5 readings,
 				' 3/1.033 ≈ 2.90.
 				.F = .n / .Sum_miInv
+			Else
+				.F = 1
+			End If
+			' One subject leaves no between-subject degrees of freedom, and 1 avoids an invalid
+			' quantile.
+			If .n - 1 > 0 Then
 				.Chi2n1a = NormalDistribution.InvChiStat(_analysis.CIAlpha / 2, .n - 1)
 				.Chi2n1a1 = NormalDistribution.InvChiStat(1 - _analysis.CIAlpha / 2, .n - 1)
 			Else
-				.F = 1
 				.Chi2n1a = 1
 				.Chi2n1a1 = 1
 			End If
