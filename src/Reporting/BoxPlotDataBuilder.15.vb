@@ -51,7 +51,7 @@ Namespace Reporting
 
                                 ' Numbers groups section by section. With 4 levels, level 2 of the
                                 ' second section (gtmp2 = 1) becomes group 2 + 1 * 4 = 6.
-                                .Group = gtmp1 + (gtmp2 * _sections2(gtmp2).WCol(col).OldNumLevels)
+                                .Group = gtmp1 + (gtmp2 * BoxPlotInput.SPL.NumGrp1s)
                                 .Grp1 = gtmp1
                                 .Grp2 = gtmp2 + 1
 
