@@ -25,9 +25,9 @@ Partial Friend NotInheritable Class BoxPlotDataBuilder
         End If
         _document.Ptt.Line3a = ""
         _document.Ptt.Line3b = ""
-        ' Line4a is only assigned when a warning exists, so an empty warning leaves its earlier
-        ' value in place.
-        If Len(_options.Warning) > 0 Then _document.Ptt.Line4a = _options.Warning
+        ' Line4a is cleared when there is no warning, so no warning from an earlier run stays
+        ' on the page.
+        If Len(_options.Warning) > 0 Then _document.Ptt.Line4a = _options.Warning Else _document.Ptt.Line4a = ""
 
         ''Show the reports
         ReportSettings.PageLayout.PageBreakFlag = 0
