@@ -91,9 +91,9 @@ Namespace Reporting
 					ReportPrinter.WriteTitle2(StringTable.GetString(655586), 0, _document)
 
 					ReportPrinter.ApplyTabStops(ValueRuler, _document)
-					ReportPrinter.Invoke("", 0, "", 0, StringTable.GetString(799926), 0, StringTable.GetString(204463), 0, "", 0, "", 0, _document)
+					ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(799926), 0, StringTable.GetString(204463), 0, "", 0, "", 0, StringTable.GetString(898789), 0, _document)
 
-					ReportPrinter.Invoke(StringTable.GetString(799228), 0, StringTable.GetString(797856), 0, StringTable.GetString(799939), 0, StringTable.GetString(800021), 0, StringTable.GetString(799438), 0, StringTable.GetString(817308), 0, _document)
+					ReportPrinter.WriteRow(StringTable.GetString(799228), 0, StringTable.GetString(797856), 0, StringTable.GetString(799939), 0, StringTable.GetString(800021), 0, StringTable.GetString(799438), 0, StringTable.GetString(817308), 0, StringTable.GetString(898812) & _options.AlphaTestsStr & StringTable.GetString(898819), 0, _document)
 
 					ReportPrinter.ApplyFormatting(_document, 0, 0)
 				End If
