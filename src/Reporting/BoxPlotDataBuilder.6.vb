@@ -27,9 +27,9 @@ Namespace Reporting
             varAry(1) = _options.FmtV(0)
             varAry(2) = _options.FmtV(1)
             varAry(3) = _options.FmtV(10)
-            varAry(4) = _options.FmtV(2)
-            varAry(5) = _options.FmtV(12)
-            varAry(6) = _options.FmtV(8)
+            varAry(4) = _options.FmtV(12)
+            varAry(5) = _options.FmtV(8)
+            varAry(6) = _options.FmtV(0)
             varAry(7) = _options.FmtV(0)
             varAry(8) = _options.FmtV(8)
             ' Each spacing pairs by index with varAry, so both arrays must keep nine entries in
