@@ -3,14 +3,19 @@ Imports System.Math
 Namespace Reporting
 Partial Module BoxPlotRendering
 
+    ' Set while the combo legend re-enters DrawFormLegend, so the nested call keeps the
+    ' running EntryId and draws only the group part.
+    Private InComboLegend As Boolean
+
 
     Public Sub DrawFormLegend(ByVal m As Integer, ByRef l As BoxPlotStructure, ByRef mm As System.Drawing.Graphics)
 
         ' EntryId restarts at zero on every pass. Passes 2 and 3 find their data in
         ' Leg.Entry(EntryId), so every pass must number the same entries in the same order.
-        l.Legend.EntryId = 0
+        If Not InComboLegend Then l.Legend.EntryId = 0
 
         For Order As Integer = 0 To l.Legend.NumEntryOrder
+            If InComboLegend AndAlso l.Legend.EntryOrder(Order) <> 0 Then Continue For
             Select Case l.Legend.EntryOrder(Order)
                 Case 0
                     Select Case l.Formtype
@@ -81,7 +86,12 @@ Partial Module BoxPlotRendering
                             ' The combo legend is drawn by re-entering this routine with a single
                             ' plot type. That type is never a combo type, so the nested call
                             ' cannot recurse again.
-                            Call DrawFormLegend(m, l, mm)
+                            InComboLegend = True
+                            Try
+                                Call DrawFormLegend(m, l, mm)
+                            Finally
+                                InComboLegend = False
+                            End Try
 
                             ' l is passed ByRef, so the temporary Formtype and NumSections must be
                             ' restored or the caller keeps the substituted values.
@@ -109,7 +119,12 @@ Partial Module BoxPlotRendering
                                 l.Formtype = _FormType.BoxPlotFrm2
                                 l.Box.NumSections = 0
                             End If
-                            Call DrawFormLegend(m, l, mm)
+                            InComboLegend = True
+                            Try
+                                Call DrawFormLegend(m, l, mm)
+                            Finally
+                                InComboLegend = False
+                            End Try
 
                             l.Formtype = _FormType.ComboFrm2
                             l.Box.NumSections = i2
