@@ -617,15 +617,14 @@ Partial Module BoxPlotRendering
 						Case 0
 							Select Case ExtraSecID
 								Case 1
-									' When GTPlusGG is 0 the symbol term is zero. With GTPlusGG 1
-									' it is one symbol's 2.8 * radius, even though two swatches
-									' are drawn.
-									EntryHeight = MathHelper.ComputeLength(maxTHeight, ExtraSym.Radius * 2.8 * GTPlusGG)
+									' The symbol term is 2.8 * radius for each swatch drawn,
+									' one or two as given by SymbolCount.
+									EntryHeight = MathHelper.ComputeLength(maxTHeight, ExtraSym.Radius * 2.8 * SymbolCount)
 								Case 2, 3 'Non-parallel layouts after Pass 1
 									EntryHeight = Legend.MaxBoxHeight
 							End Select
 						Case 1
-							EntryHeight = MathHelper.ComputeLength(maxTHeight, ExtraSym.Radius * 2.8 * GTPlusGG)
+							EntryHeight = MathHelper.ComputeLength(maxTHeight, ExtraSym.Radius * 2.8 * SymbolCount)
 					End Select
 					
 					'Reallocate the entry array if there are more data than originally allocated for
