@@ -408,6 +408,7 @@ Namespace Reporting
 													Case 0
 														tb.Color = BP.Legend.TLab(1).TxT.Color
 													Case 1 ' PER THE TRACE
+														TempClass1 = LineStyles.GetLineInfoBoxPlotFP(groupCounter, Line.Line, BP.Box.Side(0).BoxFill)
 														tb.Color = AxisDrawer.MatchColorObsolete(TempClass1.Fill)
 														tb.Transparency = TempClass1.Transparency
 												End Select
@@ -440,6 +441,12 @@ Namespace Reporting
 
 											' STARTING POSITION FOR THIS RECORD OF THE GROUP NAME STRING
 											BP.Legend.EntryId = BP.Legend.EntryId + 1
+											If (BP.Legend.Entry Is Nothing) Then
+												ReDim BP.Legend.Entry(10)
+											End If
+											LocOfBox = BP.Legend.Entry.Count - 1
+											If (LocOfBox < BP.Legend.EntryId) Then ReDim Preserve _
+													BP.Legend.Entry(BP.Legend.EntryId + 10)
 
 											'UPDATE ARRAY COUNTER
 
@@ -474,17 +481,16 @@ Namespace Reporting
 
 													' ASSIGN DEFAULT WIDTHS AND COLOR TO TITLE AND THEN UPDATE WITH NEW INFO
 													If (BP.Legend.TLab(LineCount).CustomLength = 0) Then _
-													BP.Legend.TLab(LineCount).LineLength = BP.Legend.TLab(1).Length Else _
+													BP.Legend.TLab(LineCount).LineLength = BP.Legend.TLab(0).Length Else _
 													BP.Legend.TLab(LineCount).LineLength = BP.Legend.TLab(LineCount).Length
 													BP.Legend.TLab(LineCount).LineWidth = Line.Line.Group(0).Style.Width
 													If BP.Legend.TLabWidthSource = 1 Then _
-													BP.Legend.TLab(LineCount).LineWidth = BP.Legend.TLab(1).Width
+													BP.Legend.TLab(LineCount).LineWidth = BP.Legend.TLab(0).Width
 													If (BP.Legend.TLab(LineCount).CustomWidth = 1) Then _
 													BP.Legend.TLab(LineCount).LineWidth = BP.Legend.TLab(LineCount).Width
 
 												Case 2
-													TWidth = BP.Legend.TLab(LineCount).TWidth
-													TextHeight = BP.Legend.TLab(LineCount).THeight
+													PlotMath.CalcTextSizeGraphicsHQP(tb, TWidth, TextHeight, gr)
 													If (groupCounter = FirstOne) Then
 														SupTitleHeightSave = BP.Legend.TLab(LineCount).TitleHeight
 														SupTitleWidthSave = BP.Legend.TLab(LineCount).TitleWidth
@@ -496,8 +502,7 @@ Namespace Reporting
 													' rounds group 0 as well as this group.
 													Line.Line.Group(groupCounter).Style.Width = CInt(BP.Legend.TLab(LineCount).LineWidth)
 												Case 3
-													TWidth = BP.Legend.TLab(LineCount).TWidth
-													TextHeight = BP.Legend.TLab(LineCount).THeight
+													PlotMath.CalcTextSizeGraphicsHQP(tb, TWidth, TextHeight, gr)
 													If (groupCounter = FirstOne) Then
 														SupTitleHeightSave = BP.Legend.TLab(LineCount).TitleHeight
 														SupTitleWidthSave = BP.Legend.TLab(LineCount).TitleWidth
@@ -708,6 +713,12 @@ Namespace Reporting
 											End Select
 
 											BP.Legend.EntryId = BP.Legend.EntryId + 1
+											If (BP.Legend.Entry Is Nothing) Then
+												ReDim BP.Legend.Entry(10)
+											End If
+											LocOfBox = BP.Legend.Entry.Count - 1
+											If (LocOfBox < BP.Legend.EntryId) Then ReDim Preserve _
+													BP.Legend.Entry(BP.Legend.EntryId + 10)
 
 											'UPDATE ARRAY COUNTER
 											Select Case Task
@@ -799,8 +810,7 @@ Namespace Reporting
 													BP.Legend.GLab(groupCounter).SymRadiusTrend = BoxPlotWhichSymbol.Radius
 
 												Case 2
-													TWidth = BP.Legend.TLab(LineCount).TWidth
-													TextHeight = BP.Legend.TLab(LineCount).THeight
+													PlotMath.CalcTextSizeGraphicsHQP(tb, TWidth, TextHeight, gr)
 													If (groupCounter = FirstOne) Then
 														SupTitleHeightSave = BP.Legend.TLab(LineCount).TitleHeight
 														SupTitleWidthSave = BP.Legend.TLab(LineCount).TitleWidth
@@ -812,8 +822,7 @@ Namespace Reporting
 													BoxPlotWhichSymbol.Radius = BP.Legend.GLab(groupCounter).SymRadiusTrend
 													BoxPlotWhichSymbol.PcntSize = 100
 												Case 3
-													TWidth = BP.Legend.TLab(LineCount).TWidth
-													TextHeight = BP.Legend.TLab(LineCount).THeight
+													PlotMath.CalcTextSizeGraphicsHQP(tb, TWidth, TextHeight, gr)
 													If (groupCounter = FirstOne) Then
 														SupTitleHeightSave = BP.Legend.TLab(LineCount).TitleHeight
 														SupTitleWidthSave = BP.Legend.TLab(LineCount).TitleWidth
