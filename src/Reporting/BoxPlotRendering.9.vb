@@ -11,6 +11,7 @@ Partial Module BoxPlotRendering
         Dim pass As Integer = 0
         Dim ax As ScatterPlots.AxisParmsType = CType(axis.Clone, ScatterPlots.AxisParmsType)
         Dim niceMax, niceMin, axisMax, axisMin, factor As Double
+        Dim barMax, barMin As Double
         Dim k As Integer
         ' For summary, means and difference input the loop runs twice. The first pass moves Y and
         ' builds error bars. The second recomputes the limits from those error bars and rebuilds
@@ -31,6 +32,8 @@ Partial Module BoxPlotRendering
             ' niceMax equals niceMin, the Double division gives infinity or NaN rather than
             ' raising an error.
             factor = (axisMax - axisMin) / (niceMax - niceMin)
+            barMax = -1.7E+308
+            barMin = 1.7E+308
             For k = 1 To numPoints
                 With plotArray(k)
                     Select Case inputType
@@ -53,10 +56,10 @@ Partial Module BoxPlotRendering
                             If .ErrY.UserUpperBound <> -1.7E+308 Then
                                 .ErrY.UserUpperBound = CDbl(.Y + (axisMax - axisMin) / 3)
                             End If
-                            ' The limits for the second pass are overwritten for every point, so
-                            ' only the last point's bounds are used.
-                            dataMax = .ErrY.UserUpperBound
-                            dataMin = .ErrY.UserLowerBound
+                            ' The limits for the second pass are gathered over every point's
+                            ' non-empty bounds.
+                            If .ErrY.UserUpperBound <> -1.7E+308 Then barMax = Math.Max(barMax, .ErrY.UserUpperBound)
+                            If .ErrY.UserLowerBound <> -1.7E+308 Then barMin = Math.Min(barMin, .ErrY.UserLowerBound)
                         Case FENBEFEN.Enums._ProcDataInputType.MeansPlot
                             If pass = 1 Then
                                 If .Y <> -1.7E+308 Then
@@ -74,17 +77,17 @@ Partial Module BoxPlotRendering
                             If .ErrY.UserUpperBound <> -1.7E+308 Then
                                 .ErrY.UserUpperBound = CDbl(.Y + (axisMax - axisMin) / 5)
                             End If
-                            dataMax = .ErrY.UserUpperBound
-                            dataMin = .ErrY.UserLowerBound
+                            If .ErrY.UserUpperBound <> -1.7E+308 Then barMax = Math.Max(barMax, .ErrY.UserUpperBound)
+                            If .ErrY.UserLowerBound <> -1.7E+308 Then barMin = Math.Min(barMin, .ErrY.UserLowerBound)
                         Case FENBEFEN.Enums._ProcDataInputType.DiffsPlot, FENBEFEN.Enums._ProcDataInputType.DiffsPlot1
                             ' When both axis limits share a sign, the range does not include zero.
                             ' Y is then placed at the middle of the axis, so limits of 2 and 8
                             ' give Y = 5.
-                            If pass = 1 AndAlso ((axisMax > 0 And axisMin > 0) Or (axisMax < 0 And axisMin < 0)) Then
+                            If pass = 1 AndAlso .Y <> -1.7E+308 AndAlso ((axisMax > 0 And axisMin > 0) Or (axisMax < 0 And axisMin < 0)) Then
                                 .Y = (axisMax + axisMin) / 2
                             End If
                             If .ErrY.UserDelta <> -1.7E+308 Then
-                                .ErrY.UserDelta = (axisMax + axisMin) / 3
+                                .ErrY.UserDelta = (axisMax - axisMin) / 3
                             End If
                             If .ErrY.UserLowerBound <> -1.7E+308 Then
                                 ' Bounds sit a third of the axis range either side of the possibly
@@ -94,8 +97,8 @@ Partial Module BoxPlotRendering
                             If .ErrY.UserUpperBound <> -1.7E+308 Then
                                 .ErrY.UserUpperBound = CDbl(.Y + (axisMax - axisMin) / 3)
                             End If
-                            dataMax = .ErrY.UserUpperBound
-                            dataMin = .ErrY.UserLowerBound
+                            If .ErrY.UserUpperBound <> -1.7E+308 Then barMax = Math.Max(barMax, .ErrY.UserUpperBound)
+                            If .ErrY.UserLowerBound <> -1.7E+308 Then barMin = Math.Min(barMin, .ErrY.UserLowerBound)
                         Case Else
                             If .Y <> -1.7E+308 Then
                                 .Y = (.Y - niceMin) * factor + axisMin
@@ -105,6 +108,8 @@ Partial Module BoxPlotRendering
                     End Select
                 End With
             Next
+            If barMax <> -1.7E+308 Then dataMax = barMax
+            If barMin <> 1.7E+308 Then dataMin = barMin
         Loop While pass = 1
     End Sub
 
