@@ -37,8 +37,8 @@ Partial Module BoxPlotRendering
         scaledHeight = ((height * percent) / 100.0#)
         halfWidth = (scaledWidth / 2.0#)
         halfHeight = (scaledHeight / 2.0#)
-        x1 = (centerX - halfHeight)
-        x2 = (centerX + halfHeight)
+        x1 = (centerX - halfWidth)
+        x2 = (centerX + halfWidth)
         ' For a non-negative percent, y1 always ends as the larger coordinate and y2 as the
         ' smaller, whatever order they were passed in.
         y1 = (centerY + halfHeight)
@@ -75,9 +75,9 @@ Partial Module BoxPlotRendering
             If ((halfLength - space) <= 0.0#) Then
                 ' Reduce space
                 Do
-                    ' Each pass takes one unit off the space until it is shorter than the full
-                    ' length or no longer positive. A space of 12 on a length of 10 stops at 9.
-                    If (((length - space) > 0.0#) Or (space <= 0.0#)) Then
+                    ' Each pass takes one unit off the space until it is shorter than half the
+                    ' length or no longer positive. A space of 12 on a length of 10 stops at 4.
+                    If (((halfLength - space) > 0.0#) Or (space <= 0.0#)) Then
                         Exit Do
                     End If
                     space = (space - 1.0#)
