@@ -146,6 +146,8 @@ Partial Friend NotInheritable Class BreakTableBuilder
             If ResultItems(d).SecondProbability <> -1.7E+308 Then
                 Caption = If(ResultItems(d).SecondProbability < Bandwidth, StringTable.GetString(199614), StringTable.GetString(199621))
                 _rowValues(6) = Caption
+            Else
+                _rowValues(6) = Nothing
             End If
 
             ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), DoubleFlag, _rowValues(3), DoubleFlag, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, Header)
@@ -158,6 +160,8 @@ Partial Friend NotInheritable Class BreakTableBuilder
             If ResultItems(d).ThirdProbability <> -1.7E+308 Then
                 Caption = If(ResultItems(d).ThirdProbability < Bandwidth, StringTable.GetString(199614), StringTable.GetString(199621))
                 _rowValues(6) = Caption
+            Else
+                _rowValues(6) = Nothing
             End If
 
             ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), DoubleFlag, _rowValues(3), DoubleFlag, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, Header)
