@@ -7,7 +7,6 @@ Partial Friend NotInheritable Class BreakTableBuilder
         Else
             ReportSettings.PageLayout.OutputWidth = 6
         End If
-        ReportSettings.PageLayout.OutputWidth = 11
         Header.TitleRuler = _rulers(1)
         ReportPrinter.WriteTitleBlock(Header)
         ReportPrinter.ApplyFormatting(Header, 1, 1)
