@@ -144,7 +144,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
 					' Fill data array
 					xPlotData(iTempRow, iTempCol) = InputGrid(i + 1, j + 1 - 1)
 					' For table
-					If i = 1 Then yPlotTitles(iTempCol) = CStr(NewLateBinding.LateGet(Nothing, GetType(Strings), StringTable.GetString(488537), New Object() {If(InputGrid(0, j) <> "", InputGrid(0, j) & StringTable.GetString(50054), "") & InputGrid(1, j)}, Nothing, Nothing, Nothing))
+					If i = [Variant] Then yPlotTitles(iTempCol) = CStr(NewLateBinding.LateGet(Nothing, GetType(Strings), StringTable.GetString(488537), New Object() {If(InputGrid(0, j) <> "", InputGrid(0, j) & StringTable.GetString(50054), "") & InputGrid(1, j)}, Nothing, Nothing, Nothing))
 				Next j
 			Next i
 
