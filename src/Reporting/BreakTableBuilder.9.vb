@@ -71,6 +71,7 @@ Namespace Reporting
             If Weight > 0.0# And Variance > 0.0# Then
                 X = 0.0#
                 Y = 0.0#
+                Dim usedPairTotal As Double = 0.0#
                 For rowIndex = [Variant] To Order
                     For colIndex = Stage To Rank
                         If SampleSize > 0 Then
@@ -87,7 +88,7 @@ Namespace Reporting
                                 ValueMatrix(Level, 0) = ValueMatrix(Level, 0) + ValueMatrix(Level, Sequence)
                                 ValueMatrix(0, Sequence) = ValueMatrix(0, Sequence) + ValueMatrix(Level, Sequence)
                                 ValueMatrix(0, 0) = ValueMatrix(0, 0) + ValueMatrix(Level, Sequence)
-                                LabelNames(Sequence) = CStr(InputGrid(Sequence, 1))
+                                LabelNames(Sequence) = CStr(InputGrid(rowIndex + 1, 0))
                             End If
                         End If
                         ' FileName keeps the last warning set. For each cell the expected-count
@@ -123,6 +124,7 @@ Namespace Reporting
                             If Ratio <> 0.0# Then
                                 X = X + (((InputGrid(rowIndex + 1, colIndex + 1 - 1) - InputGrid(colIndex + 1, rowIndex + 1 - 1)) ^ 2.0#) / Ratio)
                                 Y = Y + 1
+                                usedPairTotal = usedPairTotal + Ratio
                             End If
                         End If
                     Next colIndex
@@ -143,9 +145,9 @@ Namespace Reporting
                             ' With a single pair the test is McNemar's, and an exact binomial
                             ' probability with p = 0.5 is added.
                             If Y = 1.0# Then
-                                ' Reads the two off-diagonal cells of the first two grid rows and
-                                ' columns.
-                                Dim pairTotal As Double = InputGrid(2, 2) + InputGrid(3, 1)
+                                ' Uses the two off-diagonal cells of the only pair with a nonzero
+                                ' count.
+                                Dim pairTotal As Double = usedPairTotal
                                 Dim upperProbability As Double = 0.0#
                                 Dim lowerProbability As Double = 0.0#
                                 ScaleX = 0.0#
@@ -288,10 +290,10 @@ Namespace Reporting
                 Else
                     Delta = 0.0#
                 End If
-                ' Cutoff scales C − D by 2m / (N²(m − 1)), with m the larger of the non-empty row
+                ' Cutoff scales C − D by 2m / (N²(m − 1)), with m the smaller of the non-empty row
                 ' and column counts.
                 ExtraCount = Rank - Repeat - [Step]
-                If (ExtraCount < Order - LineCount - Group) Then ExtraCount = Order - LineCount - Group
+                If (ExtraCount > Order - LineCount - Group) Then ExtraCount = Order - LineCount - Group
                 If (Weight * Weight * (ExtraCount - 1)) <> 0.0# Then
                     Cutoff = (2 * ExtraCount * (Sigma - Radius)) / (Weight * Weight * (ExtraCount - 1))
                 Else
