@@ -509,7 +509,7 @@ Partial Module ButtonMetrics
                             .Columns = CInt(fields(4))
                             ParseValues(fields(5), .MinValue, .MaxValue)
                             .Decimals = CInt(fields(6))
-                            .PosY = CInt(fields(7))
+                            .PosY = CInt(MathHelper.ParseNumber(fields(7)))
                             SeriesBuilder.ParseIntPair(fields(7), .PosX, .PosY)
                             .Caption = fields(10)
                             .Key = fields(8)
