@@ -75,7 +75,7 @@ Namespace Reporting
                                 Case ButtonCategory.Bordered
                                     extra = 30 + Left
                                 Case ButtonCategory.Centered
-                                    extra = 12
+                                    extra = 22
                                 Case ButtonCategory.Numbered
                                     extra = 30 + Left
                                 Case ButtonCategory.Bulleted
