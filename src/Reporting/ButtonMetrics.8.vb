@@ -199,8 +199,8 @@ Partial Module ButtonMetrics
             parts(7) = If(top = 0, 0, top)
             parts(8) = value
             parts(9) = groupIndex
-            ' The caption argument is never written; field 10 is always empty.
-            parts(10) = ""
+            ' Field 10 holds the caption argument.
+            parts(10) = caption
             parts(11) = tag
             For partIndex = 1 To lastIndex
                 result = result & parts(partIndex) & If(partIndex < lastIndex, GetString(76846), "")
