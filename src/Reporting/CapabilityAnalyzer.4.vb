@@ -319,7 +319,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                         _chartParams.MaxCount = ColumnIndex
                     End If
 
-                    If ColumnIndex > Indexes(Columns) Then
+                    If Columns > 0 AndAlso ColumnIndex > Indexes(Columns) Then
                         Indexes(Columns) = ColumnIndex
                     End If
 
@@ -372,8 +372,10 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                             ' and Periods adds the degrees of freedom. Compliance(seg,1) is then
                             ' the pooled SD: n=3 with SD 2 and n=5 with SD 1 give sqrt((8 + 4) /
                             ' (2 + 4)) = 1.414.
-                            Amplitudes(Columns) += XBars(TableColumns).SD * XBars(TableColumns).SD * (ColumnIndex - 1)
-                            Periods(Columns) += ColumnIndex - 1
+                            If Columns > 0 Then
+                                Amplitudes(Columns) += XBars(TableColumns).SD * XBars(TableColumns).SD * (ColumnIndex - 1)
+                                Periods(Columns) += ColumnIndex - 1
+                            End If
                             Call MathHelper.ClampValue(XBars(TableColumns).SD, Relaxation, Creep)
 
                             'sigma sum
@@ -552,7 +554,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                                 _chartParams.MaxCount = ColumnIndex
                             End If
 
-                            If ColumnIndex > Indexes(Columns) Then
+                            If Columns > 0 AndAlso ColumnIndex > Indexes(Columns) Then
                                 Indexes(Columns) = ColumnIndex
                             End If
 
@@ -601,8 +603,10 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                                     With XBars(TableColumns)
                                         .SD = Math.Sqrt(XBars(TableColumns).SD / (ColumnIndex - 1))
                                     End With
-                                    Amplitudes(Columns) += XBars(TableColumns).SD * XBars(TableColumns).SD * (ColumnIndex - 1)
-                                    Periods(Columns) += ColumnIndex - 1
+                                    If Columns > 0 Then
+                                        Amplitudes(Columns) += XBars(TableColumns).SD * XBars(TableColumns).SD * (ColumnIndex - 1)
+                                        Periods(Columns) += ColumnIndex - 1
+                                    End If
                                     Call MathHelper.ClampValue(XBars(TableColumns).SD, Relaxation, Creep)
 
                                     'sigma sum
