@@ -37,6 +37,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
             Lift = _chartParams.Mean(Columns) - 6 * _chartParams.Sigma(Columns)
             Torsion = _chartParams.Mean(Columns) + 6 * _chartParams.Sigma(Columns)
             _chartParams.capcount(Columns) = 0
+            Pass = 0
             For TableColumns = 1 To _chartParams.obscount
                 ' Every 1000 subgroups, control goes back to the UI and the notes box shows how
                 ' far the loop has got.
@@ -108,7 +109,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                                 _chartParams.capcount(Columns) = _chartParams.capcount(Columns) + 1
 
                                 'Put value into frequency table here.
-                                If (_chartParams.Sigma(Columns) > 0) Then Threshold = (Load - _chartParams.Mean(Columns)) / _chartParams.Sigma(Columns)
+                                If (_chartParams.Sigma(Columns) > 0) Then Threshold = (Load - _chartParams.Mean(Columns)) / _chartParams.Sigma(Columns) Else Threshold = 0
                                 ' Maps z to a bin index of about floor(z + 5.5), clamped to 2..8,
                                 ' so the tails fall into the outer bins. For example, z = 0 gives
                                 ' 550 \ 100 = 5, z = -1.2 gives 430 \ 100 = 4, and z = 2.7 gives

@@ -68,6 +68,8 @@ Partial Friend NotInheritable Class CapabilityCalculator
 								QcParams.capcount(Layer) = QcParams.capcount(Layer) + 1
 								If (QcParams.Sigma(Layer) > 0) Then
 									Shear = (Brightness - QcParams.Mean(Layer)) / QcParams.Sigma(Layer)
+								Else
+									Shear = 0
 								End If
 								' Shear is in sigma units and this gives roughly Int(Shear + 5.5).
 								' For example, Shear 0 gives 550 \ 100 = 5, and Shear -1.2 gives

@@ -22,6 +22,7 @@ Namespace Reporting
                 _parameters.cl4lower(_rowIndex) = _parameters.Mean(_rowIndex) - 4 * _parameters.Sigma(_rowIndex)
                 _parameters.cl4upper(_rowIndex) = _parameters.Mean(_rowIndex) + 4 * _parameters.Sigma(_rowIndex)
                 _parameters.capcount(_rowIndex) = 0
+                Style = 0
                 '
                 For _segmentIndex = 1 To _parameters.obscount
                     ' Every 1000 points the loop yields to the UI and logs how far it has got.
@@ -77,7 +78,7 @@ Namespace Reporting
                                     End If
                                     Buffer(Style) = Scale2
                                     _parameters.capcount(_rowIndex) = _parameters.capcount(_rowIndex) + 1
-                                    If _parameters.Sigma(_rowIndex) > 0 Then Cant = (Scale2 - _parameters.Mean(_rowIndex)) / _parameters.Sigma(_rowIndex)
+                                    If _parameters.Sigma(_rowIndex) > 0 Then Cant = (Scale2 - _parameters.Mean(_rowIndex)) / _parameters.Sigma(_rowIndex) Else Cant = 0
                                     ' Cant is a z-score. Scaling by 100 and adding 550 before the
                                     ' integer division gives half-sigma buckets centred on the
                                     ' mean. For example, z = 0 gives 550 \ 100 = 5, z = -0.51
