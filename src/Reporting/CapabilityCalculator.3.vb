@@ -405,7 +405,7 @@ Partial Friend NotInheritable Class CapabilityCalculator
 						' Sample variance from running sums: (Σx² − n·mean²)/(n−1), floored at 0
 						' against rounding. For example, 1, 2, 3 give (14 − 12)/2 = 1.
 						Transform(Layer, 1) = (Ys(Layer) - Zs(Layer) * Zs(Layer) * Xs(Layer)) / (Xs(Layer) - 1)
-						If Transform(Layer, 1) < 0 Then _
+						If Not (Transform(Layer, 1) >= 0) Then _
 						Transform(Layer, 1) = 0
 						Transform(Layer, 1) = Math.Sqrt(Transform(Layer, 1))
 						'get constant from arrays 1-25
@@ -547,12 +547,12 @@ Partial Friend NotInheritable Class CapabilityCalculator
 								' An excluded point leaves Angle unchanged, so the next moving
 								' range bridges it back to the last accepted value.
 								If SubgroupRows(CurrentRow).xbar >= Distance And SubgroupRows(CurrentRow).xbar <= Quality Then
+									Seed = Seed + 1
+									Padding = Padding + SubgroupRows(CurrentRow).xbar * SubgroupRows(CurrentRow).Count
+									Mean = Mean + SubgroupRows(CurrentRow).Count
 									If Angle <> -1.7E+308 And Confidence <> -1.7E+308 Then
 										Limit = Limit + 1
 										Determinant = Determinant + Math.Abs(Angle - Confidence)
-										Seed = Seed + 1
-										Padding = Padding + SubgroupRows(CurrentRow).xbar * SubgroupRows(CurrentRow).Count
-										Mean = Mean + SubgroupRows(CurrentRow).Count
 										If SubgroupRows(CurrentRow).SD > 0.0# Then Inertia = Inertia + SubgroupRows(CurrentRow).SD
 										Load = Load + SubgroupRows(CurrentRow).SSTotal
 										Torque = Torque + SubgroupRows(CurrentRow).SsTotalCount
@@ -660,11 +660,13 @@ Partial Friend NotInheritable Class CapabilityCalculator
 							' out here.
 							If SubgroupRows(CurrentRow).Segment = Layer Then
 								CellWriter.ReadRecord(SubgroupRows(CurrentRow).Row, QcParams.NumVars, Entries, Records, Start)
-								Skew = CDbl(Records(Entries(1).VarNo))
-								If Skew >= Distance And Skew <= Quality Then
-									Xs(Layer) = Xs(Layer) + 1
-									Zs(Layer) = Zs(Layer) + Skew
-									Ys(Layer) = Ys(Layer) + Skew * Skew
+								If Not Entries(1).IsMissing Then
+									Skew = CDbl(Records(Entries(1).VarNo))
+									If Skew >= Distance And Skew <= Quality Then
+										Xs(Layer) = Xs(Layer) + 1
+										Zs(Layer) = Zs(Layer) + Skew
+										Ys(Layer) = Ys(Layer) + Skew * Skew
+									End If
 								End If
 							End If
 						Next
@@ -672,6 +674,7 @@ Partial Friend NotInheritable Class CapabilityCalculator
 						If Xs(Layer) > 0.0# Then
 							Zs(Layer) = Zs(Layer) / Xs(Layer)
 							Deviation = (Ys(Layer) - Zs(Layer) * Zs(Layer) * Xs(Layer)) / (Xs(Layer) - 1)
+							If Not (Deviation >= 0) Then Deviation = 0
 							Deviation = Math.Sqrt(Deviation)
 							MinValue = NormalDistribution.SdFactor(Xs(Layer))
 							Heat = Deviation / MinValue
