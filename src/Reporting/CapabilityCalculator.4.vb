@@ -25,6 +25,7 @@ Partial Friend NotInheritable Class CapabilityCalculator
 			QcParams.cl4upper(Layer) = (QcParams.Mean(Layer) + (4 * QcParams.Sigma(Layer)))
 			'  Clear the capcount to start.
 			QcParams.capcount(Layer) = 0
+			Capacity = 0
 			For CurrentRow = 1 To QcParams.obscount
 				'Update user on status every 1000 observations.
 				If CurrentRow Mod 1000 = 0 Then
