@@ -26,7 +26,7 @@ Namespace Reporting
                     For CurrentRow = 1 To .obscount
 
                         If .PrimaryFlag = 0 Then
-                            DensityPlotTypes.AddPlotPoint(CurrentRow, SubgroupRows(CurrentRow).EwmaRbar, -1.7E+308, -1.7E+308, True, Qcplot(1).Groups(1), SubgroupRows(CurrentRow).Xruns, Names(CurrentRow))
+                            DensityPlotTypes.AddPlotPoint(CurrentRow, SubgroupRows(CurrentRow).EwmaRbar, -1.7E+308, -1.7E+308, True, Qcplot(1).Groups(1), SubgroupRows(CurrentRow).Rruns, Names(CurrentRow))
                         Else
                             DensityPlotTypes.AddPlotPoint(CurrentRow, SubgroupRows(CurrentRow).EwmaRbar, -1.7E+308, -1.7E+308, SubgroupRows(CurrentRow).EwmaRbar > SubgroupRows(CurrentRow).ErLimits.Upper Or SubgroupRows(CurrentRow).EwmaRbar < SubgroupRows(CurrentRow).ErLimits.Lower, Qcplot(1).Groups(1), SubgroupRows(CurrentRow).Rruns, Names(CurrentRow))
                         End If

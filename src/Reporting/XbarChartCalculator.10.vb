@@ -123,7 +123,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
             For _segmentIndex = 1 To _parameters.obscount
                 If _parameters.PrimaryFlag = 0 Then
                     DensityPlotTypes.AddXbarPoints(_segmentIndex, XbarPoints(_segmentIndex).EwmaRbar, -1.7E+308, -1.7E+308, True, elimit(1).Groups(1), _
-                                                XbarPoints(_segmentIndex).Xruns, Names(_segmentIndex), Units(_segmentIndex))
+                                                XbarPoints(_segmentIndex).Rruns, Names(_segmentIndex), Units(_segmentIndex))
                 Else
                     DensityPlotTypes.AddXbarPoints(_segmentIndex, XbarPoints(_segmentIndex).EwmaRbar, -1.7E+308, -1.7E+308, (XbarPoints(_segmentIndex).EwmaRbar > XbarPoints(_segmentIndex).ErLimits.Upper) Or (XbarPoints(_segmentIndex).EwmaRbar < XbarPoints(_segmentIndex).ErLimits.Lower), elimit(1).Groups(1), _
                                                 XbarPoints(_segmentIndex).Rruns, Names(_segmentIndex), Units(_segmentIndex))
