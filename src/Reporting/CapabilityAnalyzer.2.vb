@@ -523,6 +523,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 		Bins = 3
 		ItemCount = 2
 		Call BuildXbarChart()
+		If Len(FileName) > 0 Then GoTo ShowError
 		'compute statistics and store values
 		Call ComputeXbarValues()
 		Call BuildChartNotes()

@@ -614,6 +614,7 @@ Partial Friend NotInheritable Class ChartBuilder2
         ChartType = 3
         Sequence = 2
         ComputeXbarStatistics()
+        If Len(ErrorMessage) > 0 Then GoTo EH_Label1
         ' UpdateXbarStats runs only on the second pass, between the statistics and the report
         ' pages.
         UpdateXbarStats()

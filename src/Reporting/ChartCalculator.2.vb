@@ -623,6 +623,7 @@ Namespace Reporting
             AxialCount = 3
             CombinationCount = 2
             ComputeChart()
+            If Len(ErrorMessage) > 0 Then GoTo ExitProc
             ComputeXbarValues()
             BuildPlots()
             Panel.WriteProcSettingsReport(1, SectionElement)

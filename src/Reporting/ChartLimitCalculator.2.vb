@@ -590,6 +590,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
             _chartMode = 3
             _decimalPlaces = 2
             BuildChartData()
+            If (Len(_errorMessage) > 0) Then GoTo L4
             UpdateXbarValues()
             BuildReport()
             ' The settings report is written once, after both chart passes have printed.

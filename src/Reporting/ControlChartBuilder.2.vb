@@ -671,6 +671,7 @@ Namespace Reporting
             Stage = 3
             _iterationCount = 2
             BuildChart()
+            If Len(_errorMessage) > 0 Then GoTo Continue4
             GenerateReport()
             ' The settings report is written once, after both passes.
             _panel.WriteProcSettingsReport(1, Document)

@@ -576,6 +576,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
         Cycles = 3
         Precision = 2
         RecalculateXbarCharts()
+        If Len(_errorMessage) > 0 Then GoTo L4
         RecalculateXbar()
         GenerateReport()
         ' The settings report is written only when both passes complete.

@@ -632,6 +632,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
         _bayCount = 2
 
         CalculateChartData()
+        If Len(_errorMessage) > 0 Then GoTo L4
         ' Subgroup statistics are recomputed only on this second pass, before it renders.
         RecomputeSubgroupStats()
         Call RenderReport()
