@@ -676,7 +676,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
             If Phases(Columns) > 1.0 Then
                 Readings(Columns) = Angles(Columns) / Phases(Columns)
                 If ItemCount = 1 Then
-                    Compliance(Columns, 1) = Math.Sqrt(Amplitudes(Columns) / Periods(Columns))
+                    Compliance(Columns, 1) = If(Periods(Columns) > 0, Math.Sqrt(Amplitudes(Columns) / Periods(Columns)), 0.0)
                 End If
             Else
                 Readings(Columns) = 0.0
@@ -762,7 +762,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                     If LeftValues(Columns) > 0.0 Then
                         CenterValues(Columns) = CenterValues(Columns) / LeftValues(Columns)
                         Weighting(Columns, 1) = (RightValues(Columns) - CenterValues(Columns) * CenterValues(Columns) * LeftValues(Columns)) / (LeftValues(Columns) - 1.0)
-                        If Weighting(Columns, 1) < 0.0 Then
+                        If Not (Weighting(Columns, 1) >= 0.0) Then
                             Weighting(Columns, 1) = 0.0
                         End If
                         Weighting(Columns, 1) = Math.Sqrt(Weighting(Columns, 1))

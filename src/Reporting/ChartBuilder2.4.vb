@@ -619,7 +619,7 @@ Namespace Reporting
                 If Probes(SampleIndex) > 1.0# Then
                     Harmonics(SampleIndex) = Anchors(SampleIndex) / Probes(SampleIndex)
                     If Sequence = 1 Then
-                        Surface(SampleIndex, 1) = Math.Sqrt(Targets(SampleIndex) / Outputs(SampleIndex))
+                        Surface(SampleIndex, 1) = If(Outputs(SampleIndex) > 0, Math.Sqrt(Targets(SampleIndex) / Outputs(SampleIndex)), 0.0#)
                     End If
                 Else
                     Harmonics(SampleIndex) = 0.0#
@@ -704,7 +704,7 @@ Namespace Reporting
                         ' is 2.
                         If ValuesA(SampleIndex) > 0.0# Then
                             ValuesC(SampleIndex) = ValuesC(SampleIndex) / ValuesA(SampleIndex)
-                            Tensor(SampleIndex, 1) = (ValuesB(SampleIndex) - ValuesC(SampleIndex) * ValuesC(SampleIndex) * ValuesA(SampleIndex)) / (ValuesA(SampleIndex) - 1.0#)
+                            If ValuesA(SampleIndex) > 1.0# Then Tensor(SampleIndex, 1) = (ValuesB(SampleIndex) - ValuesC(SampleIndex) * ValuesC(SampleIndex) * ValuesA(SampleIndex)) / (ValuesA(SampleIndex) - 1.0#) Else Tensor(SampleIndex, 1) = 0.0#
                             If Tensor(SampleIndex, 1) < 0.0# Then Tensor(SampleIndex, 1) = 0.0#
                             Tensor(SampleIndex, 1) = Math.Sqrt(Tensor(SampleIndex, 1))
                             Thickness = NormalDistribution.GetC4(ValuesA(SampleIndex))

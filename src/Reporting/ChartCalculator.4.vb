@@ -538,7 +538,7 @@ Namespace Reporting
                 If PlotYValues(LayoutRows) > 1.0# Then
                     LoadHistory(LayoutRows) = PlotXValues(LayoutRows) / PlotYValues(LayoutRows)
                     If CombinationCount = 1 Then
-                        GridWeights(LayoutRows, 1) = Sqrt(PlotZValues(LayoutRows) / PlotWeights(LayoutRows))
+                        GridWeights(LayoutRows, 1) = If(PlotWeights(LayoutRows) > 0, Sqrt(PlotZValues(LayoutRows) / PlotWeights(LayoutRows)), 0.0#)
                     End If
                 Else
                     LoadHistory(LayoutRows) = 0.0#
@@ -622,7 +622,7 @@ Namespace Reporting
                             ' against rounding, then the root is divided by c4(n). For 5, 8, 6 the
                             ' value is (125 - 120.333)/2 = 2.333, giving a root of 1.528.
                             ShearDistribution(LayoutRows, 1) = (MomentValues(LayoutRows) - DisplacementValues(LayoutRows) * DisplacementValues(LayoutRows) * ForceValues(LayoutRows)) / (ForceValues(LayoutRows) - 1.0#)
-                            If ShearDistribution(LayoutRows, 1) < 0.0# Then ShearDistribution(LayoutRows, 1) = 0.0#
+                            If Not (ShearDistribution(LayoutRows, 1) >= 0.0#) Then ShearDistribution(LayoutRows, 1) = 0.0#
                             ShearDistribution(LayoutRows, 1) = Sqrt(ShearDistribution(LayoutRows, 1))
                             FlangeThickness = NormalDistribution.GetC4(ForceValues(LayoutRows))
                             GridWeights(LayoutRows, 1) = ShearDistribution(LayoutRows, 1) / FlangeThickness

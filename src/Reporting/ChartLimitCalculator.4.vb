@@ -517,7 +517,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
             If _plotYs(Row) > 1.0 Then
                 _plotPoints(Row) = _plotXs(Row) / _plotYs(Row)
                 If _decimalPlaces = 1 Then
-                    _sectionGridB(Row, 1) = Math.Sqrt(_plotZs(Row) / _plotWeights(Row))
+                    _sectionGridB(Row, 1) = If(_plotWeights(Row) > 0, Math.Sqrt(_plotZs(Row) / _plotWeights(Row)), 0.0)
                 End If
             Else
                 _plotPoints(Row) = 0.0
@@ -600,7 +600,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                         ' - 1. Example: 2, 4, 6 give 56 - 3 * 16 = 8, then 8 / 2 = 4, SD 2.
                         ' Rounding can push the result slightly below zero, hence the clip.
                         _offsetGrid(Row, 1) = (_smoothedData(Row) - _residuals(Row) * _residuals(Row) * _rawData(Row)) / (_rawData(Row) - 1.0)
-                        If _offsetGrid(Row, 1) < 0.0 Then _offsetGrid(Row, 1) = 0.0
+                        If Not (_offsetGrid(Row, 1) >= 0.0) Then _offsetGrid(Row, 1) = 0.0
                         _offsetGrid(Row, 1) = Math.Sqrt(_offsetGrid(Row, 1))
                         _sigmaLow = NormalDistribution.SdBiasFactor(_rawData(Row))
                         _sectionGridB(Row, 1) = _offsetGrid(Row, 1) / _sigmaLow

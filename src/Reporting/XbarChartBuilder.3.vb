@@ -629,7 +629,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 			If _yValues(ColumnIndex) > 1 Then
 				_tickValues(ColumnIndex) = _xValues(ColumnIndex) / _yValues(ColumnIndex)
 				If _pageIndex = 1 Then
-					_plotGridY(ColumnIndex, 1) = Sqrt(_zValues(ColumnIndex) / _wValues(ColumnIndex))
+					_plotGridY(ColumnIndex, 1) = If(_wValues(ColumnIndex) > 0, Sqrt(_zValues(ColumnIndex) / _wValues(ColumnIndex)), 0.0)
 				End If
 			Else
 				_tickValues(ColumnIndex) = 0.0
@@ -720,7 +720,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 						' 6 that is (56 - 3·16)/2 = 4, so the SD is 2. Rounding can leave a small
 						' negative result, which is clamped to zero below.
 						_sectionGrid(ColumnIndex, 1) = (_strainValues(ColumnIndex) - (_displacementValues(ColumnIndex) * _displacementValues(ColumnIndex) * _stressValues(ColumnIndex))) / (_stressValues(ColumnIndex) - 1)
-						If _sectionGrid(ColumnIndex, 1) < 0.0 Then _sectionGrid(ColumnIndex, 1) = 0.0
+						If Not (_sectionGrid(ColumnIndex, 1) >= 0.0) Then _sectionGrid(ColumnIndex, 1) = 0.0
 						_sectionGrid(ColumnIndex, 1) = Sqrt(_sectionGrid(ColumnIndex, 1))
 
 						_stepSize = NormalDistribution.GetC4(_stressValues(ColumnIndex))

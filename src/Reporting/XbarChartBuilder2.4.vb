@@ -476,7 +476,7 @@ For ChartIndex = 1 To RowCount
 	' Pooled variance and SD need more than one degree of freedom in the segment.
 	If _plotYValues(ChartIndex) > 1.0 Then
 		_plotBaseline(ChartIndex) = _plotXValues(ChartIndex) / _plotYValues(ChartIndex)
-		If _bandIndex = 1 Then _plotMatrix(ChartIndex, 1) = Math.Sqrt(_plotZValues(ChartIndex) / _plotWeights(ChartIndex))
+		If _bandIndex = 1 Then _plotMatrix(ChartIndex, 1) = If(_plotWeights(ChartIndex) > 0, Math.Sqrt(_plotZValues(ChartIndex) / _plotWeights(ChartIndex)), 0.0)
 	Else
 		_plotBaseline(ChartIndex) = 0.0
 		_plotMatrix(ChartIndex, 1) = 0.0
@@ -540,7 +540,7 @@ For ChartIndex = 1 To RowCount
 				' give (56 - 48) / 2 = 4, so the SD is 2. A small negative result from rounding is
 				' clamped to zero before the square root.
 				_sectionGrid(ChartIndex, 1) = (_cumulativeValues(ChartIndex) - _rankedValues(ChartIndex) * _rankedValues(ChartIndex) * _histogramBins(ChartIndex)) / (_histogramBins(ChartIndex) - 1)
-				If _sectionGrid(ChartIndex, 1) < 0.0 Then _sectionGrid(ChartIndex, 1) = 0.0
+				If Not (_sectionGrid(ChartIndex, 1) >= 0.0) Then _sectionGrid(ChartIndex, 1) = 0.0
 				_sectionGrid(ChartIndex, 1) = Math.Sqrt(_sectionGrid(ChartIndex, 1))
 				_meanValue = NormalDistribution.C4Constant(_histogramBins(ChartIndex))
 				_plotMatrix(ChartIndex, 1) = _sectionGrid(ChartIndex, 1) / _meanValue

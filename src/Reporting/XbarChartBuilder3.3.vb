@@ -648,7 +648,7 @@ Namespace Reporting
                         ' The pooled standard deviation is the square root of the summed squares
                         ' over the summed degrees of freedom. It is stored only when CutoffIndex =
                         ' 1.
-                        SecondMatrix(FirstSection, 1) = Math.Sqrt(ThirdScatter(FirstSection) / FourthScatter(FirstSection))
+                        SecondMatrix(FirstSection, 1) = If(FourthScatter(FirstSection) > 0, Math.Sqrt(ThirdScatter(FirstSection) / FourthScatter(FirstSection)), 0.0#)
                     End If
                 Else
                     BiasValues(FirstSection) = 0.0#
@@ -746,7 +746,7 @@ Namespace Reporting
                             ' so the SD is 2. A slightly negative result from rounding is clipped
                             ' to zero before the square root.
                             ThirdGrid(FirstSection, 1) = (SecondSeries(FirstSection) - ThirdSeries(FirstSection) * ThirdSeries(FirstSection) * FirstSeries(FirstSection)) / (FirstSeries(FirstSection) - 1)
-                            If ThirdGrid(FirstSection, 1) < 0.0# Then ThirdGrid(FirstSection, 1) = 0.0#
+                            If Not (ThirdGrid(FirstSection, 1) >= 0.0#) Then ThirdGrid(FirstSection, 1) = 0.0#
                             ThirdGrid(FirstSection, 1) = Math.Sqrt(ThirdGrid(FirstSection, 1))
                             ' The individual-value SD is divided by c4 for the number of single
                             ' values, which removes its bias as a sigma estimate.

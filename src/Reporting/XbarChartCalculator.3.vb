@@ -614,7 +614,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
             If Ordinates(_rowIndex) > 1 Then
                 Trace(_rowIndex) = Abscissa(_rowIndex) / Ordinates(_rowIndex)
                 If Priority = 1 Then
-                    CenterMatrix(_rowIndex, 1) = Sqrt(Residuals(_rowIndex) / Gradients(_rowIndex))
+                    CenterMatrix(_rowIndex, 1) = If(Gradients(_rowIndex) > 0, Sqrt(Residuals(_rowIndex) / Gradients(_rowIndex)), 0.0#)
                 End If
             Else
                 Trace(_rowIndex) = 0.0#
@@ -694,7 +694,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
                         ' slightly negative result from rounding is clipped to 0 before the square
                         ' root.
                         Hessian(_rowIndex, 1) = (SegmentSumSquares(_rowIndex) - SegmentSums(_rowIndex) * SegmentSums(_rowIndex) * SegmentCounts(_rowIndex)) / (SegmentCounts(_rowIndex) - 1.0#)
-                        If (Hessian(_rowIndex, 1) < 0) Then Hessian(_rowIndex, 1) = 0.0#
+                        If Not (Hessian(_rowIndex, 1) >= 0) Then Hessian(_rowIndex, 1) = 0.0#
                         Hessian(_rowIndex, 1) = Sqrt(Hessian(_rowIndex, 1))
                         BiasCorrectionFactor = NormalDistribution.GetC4(SegmentCounts(_rowIndex))
                         CenterMatrix(_rowIndex, 1) = Hessian(_rowIndex, 1) / BiasCorrectionFactor
