@@ -86,7 +86,7 @@ Namespace Reporting
                             Level = ChartParams.ChartRows.LastRow
 
                         Case 3
-                            GroupCount = ChartParams.ChartRows.Last - ChartParams.ChartRows.N
+                            GroupCount = ChartParams.ChartRows.Last - ChartParams.ChartRows.N + 1
                             Level = ChartParams.ChartRows.Last
                         Case 4
                             GroupCount = XBars(1).Row

@@ -68,8 +68,8 @@ Partial Friend NotInheritable Class ControlChartBuilder
                 Case 2
                     _firstRow = 1 : _lastRow = Parameters.obscount
                 Case 3
-                    ' A Last of 50 and an N of 10 give rows 40 to 50.
-                    _firstRow = Parameters.ChartRows.Last - Parameters.ChartRows.N : _lastRow = Parameters.ChartRows.Last
+                    ' A Last of 50 and an N of 10 give rows 41 to 50.
+                    _firstRow = Parameters.ChartRows.Last - Parameters.ChartRows.N + 1 : _lastRow = Parameters.ChartRows.Last
                 Case 4
                     _firstRow = XbarTypes(1).Row : _lastRow = XbarTypes(Parameters.obscount).Row
                 Case 5

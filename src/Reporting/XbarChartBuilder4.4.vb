@@ -93,7 +93,7 @@ Namespace Reporting
                             Cursor = 1 : Capacity = QcParams.obscount
                         Case 1 : Cursor = QcParams.ChartRows.FirstRow : Capacity = QcParams.ChartRows.LastRow
                         Case 2 : Cursor = 1 : Capacity = QcParams.obscount
-                        Case 3 : Cursor = QcParams.ChartRows.Last - QcParams.ChartRows.N : Capacity = QcParams.ChartRows.Last
+                        Case 3 : Cursor = QcParams.ChartRows.Last - QcParams.ChartRows.N + 1 : Capacity = QcParams.ChartRows.Last
                         Case 4 : Cursor = XBars(1).Row : Capacity = XBars(QcParams.obscount).Row
                         Case 5 : Cursor = XBars(1).Row : Capacity = XBars(QcParams.obscount).Row
                     End Select
