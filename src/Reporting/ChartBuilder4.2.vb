@@ -357,6 +357,7 @@ Namespace Reporting
             End If
 
             If QcParams.PointLabelVar > 0 Then
+                CellWriter.GetVariableInfo(ImportModels.ChartColumnCodes.FormatDefinition, QcParams.PointLabelVar, VariableInfo)
                 ValueItems(ExtraIndex).InternalType = FENBEFEN.Enums._InternalType.Text
                 If Len(VariableInfo.Format) > 0 Then
                     ValueItems(ExtraIndex).Format = VariableInfo.Format
