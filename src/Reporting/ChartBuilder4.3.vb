@@ -77,7 +77,7 @@ Partial Friend NotInheritable Class ChartBuilder4
 						If ScaleY < 0.0R Then
 							FirstIndex = 1
 						End If
-						If ScaleX < 0.0R Then
+						If ScaleX < 0.0R OrElse (ScaleX = 0.0R AndAlso QcParams.ChartType <> 2) Then
 							FirstIndex = 1
 						End If
 						If QcParams.ChartType = 2 Then

@@ -86,7 +86,7 @@ Partial Friend NotInheritable Class XbarChartBuilder4
                         If StrokeRatio < 0.0# Then
                             RowCount = 1
                         End If
-                        If FillRatio < 0.0# Then
+                        If FillRatio < 0.0# OrElse (FillRatio = 0.0# AndAlso QcParams.ChartType <> 2) Then
                             RowCount = 1
                         End If
                         ' For type 2 the denominator is set to the count itself so the division

@@ -79,7 +79,7 @@ Namespace Reporting
                             If _dimensionSix > 0 Then _thresholdValue = CDbl(_objectItemsA(_dimensionSix))
                             If _columnCount > 0 Then _ratioValue = CDbl(_objectItemsA(_columnCount))
                             If _thresholdValue < 0 Then _levelIndex = 1
-                            If _ratioValue < 0 Then _levelIndex = 1
+                            If _ratioValue < 0 OrElse (_ratioValue = 0 AndAlso _chartParams.ChartType <> 2) Then _levelIndex = 1
 
 
                             ' For ChartType 2 the size is the count itself, with 0 mapped to 1, so
