@@ -439,6 +439,7 @@ Partial Friend NotInheritable Class ChartBuilder2
         If ChartParams.NumVars = 1 Then RowIndex = 1
         If ChartParams.InputType = 1 Then
             If RowIndex = 1 Then
+                Comment = ""
                 For Index1 = 1 To ChartParams.NumVars
                     Comment = Comment & FactorsExtra(Index1).VarName
                     If Index1 < ChartParams.NumVars Then Comment = Comment & StringTable.GetString(37148)

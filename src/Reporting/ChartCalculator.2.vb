@@ -459,10 +459,11 @@ Namespace Reporting
                 ' contiguous run shows only the first and last names joined by text 1743; for
                 ' example, columns 4 to 6 show the names of 4 and 6.
                 If NodeCount = 1 Then '    Make variable list
+                    RunTag = ""
                     For RowCount = 1 To Parameters.NumVars
                         ' If a size-1 subgroup switched the input type, RunTag may already hold
-                        ' the response name from the earlier read, and this list is appended after
-                        ' it.
+                        ' the response name from the earlier read, so it is cleared before this
+                        ' list is built.
                         RunTag = RunTag + CombinedFactors(RowCount).VarName
                         If RowCount < Parameters.NumVars Then RunTag = RunTag & StringTable.GetString(37148)
                     Next

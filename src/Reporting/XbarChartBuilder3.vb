@@ -443,6 +443,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
 			' Non-adjacent columns are listed by name with spaces, for example "A C". An adjacent
 			' run is shown as its first and last name, for example "A-C".
 			If RowCount = 1 Then
+				SourceName = ""
 				For RunCount = 1 To _chartParams.NumVars
 					SourceName = SourceName & FactorsO(RunCount).VarName
 					If RunCount < _chartParams.NumVars Then
