@@ -267,7 +267,7 @@ Namespace Reporting
                             Parameters.mincount(LayoutRows) = ElementCount
                         End If
                         If ElementCount > Parameters.MaxCount Then Parameters.MaxCount = ElementCount
-                        If ElementCount > PlotIndices(LayoutRows) Then PlotIndices(LayoutRows) = ElementCount
+                        If LayoutRows > 0 AndAlso ElementCount > PlotIndices(LayoutRows) Then PlotIndices(LayoutRows) = ElementCount
                         If LayoutRows > 0 Then TypeIndices(LayoutRows) += 1
 
                         ' Subgroups with two or more values feed the SD sums. A single value goes
@@ -295,8 +295,8 @@ Namespace Reporting
                             ' Pooled SD
                             If Bars(CurrentIndex).SD > 0.0# Then
                                 Bars(CurrentIndex).SD = Sqrt(Bars(CurrentIndex).SD / (ElementCount - 1))
-                                PlotZValues(LayoutRows) += Bars(CurrentIndex).SD * Bars(CurrentIndex).SD * (ElementCount - 1)
-                                PlotWeights(LayoutRows) += ElementCount - 1
+                                If LayoutRows > 0 Then PlotZValues(LayoutRows) += Bars(CurrentIndex).SD * Bars(CurrentIndex).SD * (ElementCount - 1)
+                                If LayoutRows > 0 Then PlotWeights(LayoutRows) += ElementCount - 1
                                 MathHelper.ClampValue(Bars(CurrentIndex).SD, WarpingConstant, TorsionalConstant)
                                 If LayoutRows > 0 Then SectionWidths(LayoutRows) += Bars(CurrentIndex).SD
                             End If
@@ -433,7 +433,7 @@ Namespace Reporting
                                     Parameters.mincount(LayoutRows) = ElementCount
                                 End If
                                 If ElementCount > Parameters.MaxCount Then Parameters.MaxCount = ElementCount
-                                If ElementCount > PlotIndices(LayoutRows) Then PlotIndices(LayoutRows) = ElementCount
+                                If LayoutRows > 0 AndAlso ElementCount > PlotIndices(LayoutRows) Then PlotIndices(LayoutRows) = ElementCount
                                 If LayoutRows > 0 Then TypeIndices(LayoutRows) += 1
 
                                 If ElementCount > 1 Then
@@ -458,8 +458,8 @@ Namespace Reporting
                                     ' Pooled SD
                                     If Bars(CurrentIndex).SD > 0.0# Then
                                         Bars(CurrentIndex).SD = Sqrt(Bars(CurrentIndex).SD / (ElementCount - 1))
-                                        PlotZValues(LayoutRows) += Bars(CurrentIndex).SD * Bars(CurrentIndex).SD * (ElementCount - 1)
-                                        PlotWeights(LayoutRows) += ElementCount - 1
+                                        If LayoutRows > 0 Then PlotZValues(LayoutRows) += Bars(CurrentIndex).SD * Bars(CurrentIndex).SD * (ElementCount - 1)
+                                        If LayoutRows > 0 Then PlotWeights(LayoutRows) += ElementCount - 1
                                         MathHelper.ClampValue(Bars(CurrentIndex).SD, WarpingConstant, TorsionalConstant)
                                         If LayoutRows > 0 Then SectionWidths(LayoutRows) += Bars(CurrentIndex).SD
                                     End If
