@@ -384,6 +384,7 @@ Partial Friend NotInheritable Class ChartCalculator2
         End If
 
         If Parameters.PointLabelVar > 0 Then
+            Call CellWriter.GetVariableInfo(ImportModels.ChartColumnCodes.FormatDefinition, Parameters.PointLabelVar, VariableInfo)
             Values(Level).InternalType = FENBEFEN.Enums._InternalType.Text
             If Len(VariableInfo.Format) > 0 Then
                 Values(Level).Format = VariableInfo.Format
@@ -470,8 +471,10 @@ Partial Friend NotInheritable Class ChartCalculator2
             Select Case Parameters.CalcRows.Method
                 Case 0, 1, 2, 3
                 Case 4 'keep 1
+                    Parameters.CalcRows.RowKeepMethod = 1
                     Comment = CStr(StringTable.GetString(920577) & Cells(221).ParagraphValues(0) & StringTable.GetString(920592) & Cells(222).ParagraphValues(0))
                 Case 5 'keep 1 (delete but this is the same way)
+                    Parameters.CalcRows.RowKeepMethod = 1
                     Comment = CStr(StringTable.GetString(920577) & Cells(223).ParagraphValues(0) & StringTable.GetString(920609) & Cells(224).ParagraphValues(0))
                 Case Else
             End Select
