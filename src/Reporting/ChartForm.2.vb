@@ -75,6 +75,10 @@ Namespace Reporting
             _format.ShowDefinitions = CInt(lateResult)
 
             ReadBoundedValue(_cellStyles(71).Values(0), 0, 1, 0.0, 100.0, _format.Alpha, _height)
+            If _height > 0 Then
+                _caption = StringTable.GetString(1247886)
+                GoTo ShowMessage
+            End If
             ' The panel holds a confidence percentage, which is turned into alpha here: 95 becomes
             ' 0.05.
             _format.Alpha = (100.0 - _format.Alpha) / 100.0
@@ -97,7 +101,7 @@ Namespace Reporting
             ReadBoundedValue(_cellStyles(84).Values(0), 1, 1, 0.0, 1.0, _format.LowerLimit, _height)
             ReadBoundedValue(_cellStyles(85).Values(0), 1, 1, 0.0, 1.0, _format.UpperLimit, _width)
             ' _height and _width act as error flags here, and any nonzero flag rejects the limits.
-            ' The flag set while reading the confidence level is overwritten before this test.
+            ' The flag set while reading the confidence level is tested before it is overwritten.
             If _height + _width > 0 Then
                 _caption = StringTable.GetString(1248011)
                 GoTo ShowMessage
