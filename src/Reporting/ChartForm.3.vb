@@ -23,7 +23,7 @@ Namespace Reporting
             ReDim _format.BlockNames(_format.RowCount)
 
             For _fontSize = 1 To _format.RowCount
-                If _lineWidth Mod 50 = 0 Then
+                If _fontSize Mod 50 = 0 Then
                     ProgressReporter.DoEvents2()
                 End If
                 If FilterEngine.IsRowAllowed(_fontSize) Then
@@ -280,7 +280,7 @@ Namespace Reporting
                             Else
                                 _seriesData(_rowIndex).N1(_minLabel, _bandCount) = _seriesData(_rowIndex).N1(_minLabel, _bandCount) + _entries(_splitCount).Freq
                                 If _minLabel <> _bandCount Then
-                                    _seriesData(_rowIndex).N0(_bandCount, _minLabel) = _seriesData(_rowIndex).N0(_minLabel, _bandCount)
+                                    _seriesData(_rowIndex).N1(_bandCount, _minLabel) = _seriesData(_rowIndex).N1(_minLabel, _bandCount)
                                 End If
                             End If
                         End If
@@ -358,17 +358,19 @@ Namespace Reporting
                 _rowIndex = _entries(_splitCount).BlockIndex
                 For _minLabel = 1 To _format.ResponseCount
                     For _bandCount = _minLabel To _format.ResponseCount
-                        With _seriesData(_rowIndex)
-                            If _entries(_splitCount).Group = 0 Then
-                                .Corr0(_minLabel, _bandCount).N = .Corr0(_minLabel, _bandCount).N + _entries(_splitCount).Freq
-                                .Corr0(_minLabel, _bandCount).MeanX = .Corr0(_minLabel, _bandCount).MeanX + _entries(_splitCount).Freq * _entries(_splitCount).Values(_minLabel)
-                                .Corr0(_minLabel, _bandCount).MeanY = .Corr0(_minLabel, _bandCount).MeanY + _entries(_splitCount).Freq * _entries(_splitCount).Values(_bandCount)
-                            Else
-                                .Corr1(_minLabel, _bandCount).N = .Corr1(_minLabel, _bandCount).N + _entries(_splitCount).Freq
-                                .Corr1(_minLabel, _bandCount).MeanX = .Corr1(_minLabel, _bandCount).MeanX + _entries(_splitCount).Freq * _entries(_splitCount).Values(_minLabel)
-                                .Corr1(_minLabel, _bandCount).MeanY = .Corr1(_minLabel, _bandCount).MeanY + _entries(_splitCount).Freq * _entries(_splitCount).Values(_bandCount)
-                            End If
-                        End With
+                        If Not (_entries(_splitCount).Values(_minLabel) = -1.7E+308) And Not (_entries(_splitCount).Values(_bandCount) = -1.7E+308) Then
+                            With _seriesData(_rowIndex)
+                                If _entries(_splitCount).Group = 0 Then
+                                    .Corr0(_minLabel, _bandCount).N = .Corr0(_minLabel, _bandCount).N + _entries(_splitCount).Freq
+                                    .Corr0(_minLabel, _bandCount).MeanX = .Corr0(_minLabel, _bandCount).MeanX + _entries(_splitCount).Freq * _entries(_splitCount).Values(_minLabel)
+                                    .Corr0(_minLabel, _bandCount).MeanY = .Corr0(_minLabel, _bandCount).MeanY + _entries(_splitCount).Freq * _entries(_splitCount).Values(_bandCount)
+                                Else
+                                    .Corr1(_minLabel, _bandCount).N = .Corr1(_minLabel, _bandCount).N + _entries(_splitCount).Freq
+                                    .Corr1(_minLabel, _bandCount).MeanX = .Corr1(_minLabel, _bandCount).MeanX + _entries(_splitCount).Freq * _entries(_splitCount).Values(_minLabel)
+                                    .Corr1(_minLabel, _bandCount).MeanY = .Corr1(_minLabel, _bandCount).MeanY + _entries(_splitCount).Freq * _entries(_splitCount).Values(_bandCount)
+                                End If
+                            End With
+                        End If
                     Next
                 Next
             Next
@@ -397,22 +399,24 @@ Namespace Reporting
                 _rowIndex = _entries(_splitCount).BlockIndex
                 For _minLabel = 1 To _format.ResponseCount
                     For _bandCount = _minLabel To _format.ResponseCount
-                        If _entries(_splitCount).Group = 0 Then
-                            With _seriesData(_rowIndex).Corr0(_minLabel, _bandCount)
-                                _lowerBound = _entries(_splitCount).Values(_minLabel) - .MeanX
-                                _thresholdValue = _entries(_splitCount).Values(_bandCount) - .MeanY
-                                .SDX = .SDX + _lowerBound * _lowerBound * _entries(_splitCount).Freq
-                                .SDY = .SDY + _thresholdValue * _thresholdValue * _entries(_splitCount).Freq
-                                .SXY = .SXY + _lowerBound * _thresholdValue * _entries(_splitCount).Freq
-                            End With
-                        Else
-                            With _seriesData(_rowIndex).Corr1(_minLabel, _bandCount)
-                                _lowerBound = _entries(_splitCount).Values(_minLabel) - .MeanX
-                                _thresholdValue = _entries(_splitCount).Values(_bandCount) - .MeanY
-                                .SDX = .SDX + _lowerBound * _lowerBound * _entries(_splitCount).Freq
-                                .SDY = .SDY + _thresholdValue * _thresholdValue * _entries(_splitCount).Freq
-                                .SXY = .SXY + _lowerBound * _thresholdValue * _entries(_splitCount).Freq
-                            End With
+                        If Not (_entries(_splitCount).Values(_minLabel) = -1.7E+308) And Not (_entries(_splitCount).Values(_bandCount) = -1.7E+308) Then
+                            If _entries(_splitCount).Group = 0 Then
+                                With _seriesData(_rowIndex).Corr0(_minLabel, _bandCount)
+                                    _lowerBound = _entries(_splitCount).Values(_minLabel) - .MeanX
+                                    _thresholdValue = _entries(_splitCount).Values(_bandCount) - .MeanY
+                                    .SDX = .SDX + _lowerBound * _lowerBound * _entries(_splitCount).Freq
+                                    .SDY = .SDY + _thresholdValue * _thresholdValue * _entries(_splitCount).Freq
+                                    .SXY = .SXY + _lowerBound * _thresholdValue * _entries(_splitCount).Freq
+                                End With
+                            Else
+                                With _seriesData(_rowIndex).Corr1(_minLabel, _bandCount)
+                                    _lowerBound = _entries(_splitCount).Values(_minLabel) - .MeanX
+                                    _thresholdValue = _entries(_splitCount).Values(_bandCount) - .MeanY
+                                    .SDX = .SDX + _lowerBound * _lowerBound * _entries(_splitCount).Freq
+                                    .SDY = .SDY + _thresholdValue * _thresholdValue * _entries(_splitCount).Freq
+                                    .SXY = .SXY + _lowerBound * _thresholdValue * _entries(_splitCount).Freq
+                                End With
+                            End If
                         End If
                     Next
                 Next
