@@ -85,7 +85,7 @@ Partial Friend NotInheritable Class ChartLayout
 
 			If _factors(_rowIndex).Fixed = -1 Then
 				Iterations = Iterations + 1
-				Counts(Iterations) = _rowIndex
+				If Iterations <= UBound(Counts) Then Counts(Iterations) = _rowIndex
 			End If
 
 		Next 
