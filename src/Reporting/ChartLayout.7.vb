@@ -92,8 +92,9 @@ Partial Friend NotInheritable Class ChartLayout
                 RowCount = LevelCounts(LetterCode)
             End If
         Next LetterCode
-        ' With no counted rows, returns without setting _errorMessage.
+        ' With no counted rows, sets the no-data error and returns.
         If _options.ObservationCount < 1 Then
+            _errorMessage = Names(17)
             Return
         End If
         Cells = New Object(_options.FactorCount, RowCount) {}
