@@ -190,7 +190,7 @@ Namespace Reporting
                                 End If
                             End If
                         Next _seriesCount
-                        If Subgroups(SubgroupIndex).Xruns <> 0 Then
+                        If Subgroups(SubgroupIndex).Xruns <> 0 Or Subgroups(SubgroupIndex).Rruns <> 0 Then
                             Parameters.NumExceptions += 1
                         End If
                     End If
