@@ -155,12 +155,14 @@ Namespace Reporting
 								' The sign of Xruns is ignored when picking the label. For
 								' example, Xruns = -2 and Xruns = 2 both select _labels(12).
 								_cellValues(5) = StringTable.GetString(988800) & _labels(10 + Math.Abs(Subgroups(SubgroupIndex).Xruns))
-								ReportPrinter.Invoke(_cellValues(1), 0, _
-								                     _cellValues(2), _decimals, _
-								                     _cellValues(3), _decimals, _
-								                     _cellValues(4), 0, _
-								                     _cellValues(5), 0, _heType)
+							Else
+								_cellValues(5) = ""
 							End If
+							ReportPrinter.Invoke(_cellValues(1), 0, _
+							                     _cellValues(2), _decimals, _
+							                     _cellValues(3), _decimals, _
+							                     _cellValues(4), 0, _
+							                     _cellValues(5), 0, _heType)
 						End If
 						' This runs for every subgroup in the segment, not only for exceptions.
 						' Resetting _copyCount makes the next exception write the title and column
