@@ -296,6 +296,7 @@ Namespace Reporting
                     End With
                 End If
             Else
+                AppContext.ActiveDocument.Grid.SuppressCellEvents = False
                 Return (False)
             End If
             With resultRange
@@ -310,6 +311,7 @@ Namespace Reporting
                         End With
                     End If
                 Else
+                    AppContext.ActiveDocument.Grid.SuppressCellEvents = False
                     Return (False)
                 End If
 
@@ -324,6 +326,7 @@ Namespace Reporting
                         End With
                     End If
                 Else
+                    AppContext.ActiveDocument.Grid.SuppressCellEvents = False
                     Return (False)
                 End If
             End If
