@@ -199,6 +199,7 @@ Friend NotInheritable Class ClipboardUndoAction
                 FilterFileUtilities.RestoreRangeFromTempFile(Me._sheet, Me._selectedRanges(0), Me._savedCellData, False)
             End If
         Else
+            AppContext.ActiveDocument.GetCurrent().IsUndoing = False
             Return False
         End If
 

@@ -251,6 +251,7 @@ Friend NotInheritable Class FocusUndoAction
                 End If
             Else
                 'must exit, the range is no longer valid
+                AppContext.ActiveDocument.GetCurrent().IsUndoing = False
                 Return False
             End If
         Next selCnt
