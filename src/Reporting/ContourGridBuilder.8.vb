@@ -18,7 +18,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
                             If ZoneIndices(Bank) = 0 Then
                                 ' Entries with a nonzero ZoneIndices are skipped, and only the
                                 ' first matching entry is used.
-                                If Mid(SeriesNames(Bank), 1, 1) = DescriptionText And Mid(SeriesNames(Bank), 3, 1) = "7" Then
+                                If Mid(SeriesNames(Bank), 1, 1) = DescriptionText And Mid(SeriesNames(Bank), 3, 1) = StringTable.GetString(5586) Then
                                     BinIndices(Anchor) = Val(Mid(SeriesNames(Bank), 2, 1))
                                     Exit For
                                 End If
