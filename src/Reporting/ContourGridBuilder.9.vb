@@ -136,7 +136,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
         End If
 
         'if it is a maximization, just negate it:
-        If Description = 1 Then   'Not a minimization
+        If Description = 1 And FlagMode = 0 Then   'Not a minimization
             PanY = -PanY
         End If
 
