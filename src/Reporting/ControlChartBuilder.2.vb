@@ -119,6 +119,7 @@ Namespace Reporting
             ' reads the response from slot 208.
             If _edgeCount = 1 Then
                 Parameters.InputType = 1
+                _statusMessage = ""
             End If
             '=================================
             'Get Calc row method and stage info
