@@ -363,6 +363,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 
                         ' A subgroup of equal values keeps SD 0 and adds nothing to the SD sum. It
                         ' still counts in Count, so it pulls the average SD down.
+                        If Columns > 0 Then Periods(Columns) += ColumnIndex - 1
                         If XBars(TableColumns).SD > 0 Then
 
                             With XBars(TableColumns)
@@ -374,7 +375,6 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                             ' (2 + 4)) = 1.414.
                             If Columns > 0 Then
                                 Amplitudes(Columns) += XBars(TableColumns).SD * XBars(TableColumns).SD * (ColumnIndex - 1)
-                                Periods(Columns) += ColumnIndex - 1
                             End If
                             Call MathHelper.ClampValue(XBars(TableColumns).SD, Relaxation, Creep)
 
@@ -598,6 +598,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 
                                 Next
 
+                                If Columns > 0 Then Periods(Columns) += ColumnIndex - 1
                                 If XBars(TableColumns).SD > 0 Then
 
                                     With XBars(TableColumns)
@@ -605,7 +606,6 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                                     End With
                                     If Columns > 0 Then
                                         Amplitudes(Columns) += XBars(TableColumns).SD * XBars(TableColumns).SD * (ColumnIndex - 1)
-                                        Periods(Columns) += ColumnIndex - 1
                                     End If
                                     Call MathHelper.ClampValue(XBars(TableColumns).SD, Relaxation, Creep)
 
@@ -759,7 +759,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                     ' squared - n * mean squared) / (n - 1). Values 2, 4, 6 give (56 - 48) / 2 =
                     ' 4, so SD is 2. A negative result from rounding is raised to 0 before the
                     ' square root.
-                    If LeftValues(Columns) > 0.0 Then
+                    If LeftValues(Columns) > 1.0 Then
                         CenterValues(Columns) = CenterValues(Columns) / LeftValues(Columns)
                         Weighting(Columns, 1) = (RightValues(Columns) - CenterValues(Columns) * CenterValues(Columns) * LeftValues(Columns)) / (LeftValues(Columns) - 1.0)
                         If Not (Weighting(Columns, 1) >= 0.0) Then

@@ -325,9 +325,10 @@ Namespace Reporting
                                     StepCount = 1
                                 End If
                             Next
-                            ' A row whose values are all equal adds nothing to Targets, Outputs or
-                            ' Profile, but it still counts in Anchors, Probes and Count. Its zero
+                            ' A row whose values are all equal adds nothing to Targets or Profile,
+                            ' but it still counts in Outputs, Anchors, Probes and Count. Its zero
                             ' therefore lowers the average standard deviation.
+                            If SampleIndex > 0 Then Outputs(SampleIndex) += (ColumnIndex - 1)
                             If XBars(Column).SD > 0 Then
                                 XBars(Column).SD = Math.Sqrt(XBars(Column).SD / (ColumnIndex - 1))
                                 If SampleIndex > 0 Then
@@ -335,7 +336,6 @@ Namespace Reporting
                                     ' Example: rows with sums of squares 8 (n = 3) and 2 (n = 2)
                                     ' give a pooled SD of sqrt(10 / 3) ≈ 1.83.
                                     Targets(SampleIndex) += XBars(Column).SD * XBars(Column).SD * (ColumnIndex - 1)
-                                    Outputs(SampleIndex) += (ColumnIndex - 1)
                                 End If
                                 Call MathHelper.ClampValue(XBars(Column).SD, Bearing, Twist)
                                 If SampleIndex > 0 Then
@@ -525,11 +525,11 @@ Namespace Reporting
                                             StepCount = 1
                                         End If
                                     Next
+                                    If SampleIndex > 0 Then Outputs(SampleIndex) += (ColumnIndex - 1)
                                     If XBars(Column).SD > 0 Then
                                         XBars(Column).SD = Math.Sqrt(XBars(Column).SD / (ColumnIndex - 1))
                                         If SampleIndex > 0 Then
                                             Targets(SampleIndex) += XBars(Column).SD * XBars(Column).SD * (ColumnIndex - 1)
-                                            Outputs(SampleIndex) += (ColumnIndex - 1)
                                         End If
                                         Call MathHelper.ClampValue(XBars(Column).SD, Bearing, Twist)
                                         If SampleIndex > 0 Then

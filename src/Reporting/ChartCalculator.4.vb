@@ -293,10 +293,10 @@ Namespace Reporting
                             Next
 
                             ' Pooled SD
+                            If LayoutRows > 0 Then PlotWeights(LayoutRows) += ElementCount - 1
                             If Bars(CurrentIndex).SD > 0.0# Then
                                 Bars(CurrentIndex).SD = Sqrt(Bars(CurrentIndex).SD / (ElementCount - 1))
                                 If LayoutRows > 0 Then PlotZValues(LayoutRows) += Bars(CurrentIndex).SD * Bars(CurrentIndex).SD * (ElementCount - 1)
-                                If LayoutRows > 0 Then PlotWeights(LayoutRows) += ElementCount - 1
                                 MathHelper.ClampValue(Bars(CurrentIndex).SD, WarpingConstant, TorsionalConstant)
                                 If LayoutRows > 0 Then SectionWidths(LayoutRows) += Bars(CurrentIndex).SD
                             End If
@@ -456,10 +456,10 @@ Namespace Reporting
                                     Next
 
                                     ' Pooled SD
+                                    If LayoutRows > 0 Then PlotWeights(LayoutRows) += ElementCount - 1
                                     If Bars(CurrentIndex).SD > 0.0# Then
                                         Bars(CurrentIndex).SD = Sqrt(Bars(CurrentIndex).SD / (ElementCount - 1))
                                         If LayoutRows > 0 Then PlotZValues(LayoutRows) += Bars(CurrentIndex).SD * Bars(CurrentIndex).SD * (ElementCount - 1)
-                                        If LayoutRows > 0 Then PlotWeights(LayoutRows) += ElementCount - 1
                                         MathHelper.ClampValue(Bars(CurrentIndex).SD, WarpingConstant, TorsionalConstant)
                                         If LayoutRows > 0 Then SectionWidths(LayoutRows) += Bars(CurrentIndex).SD
                                     End If
@@ -614,7 +614,7 @@ Namespace Reporting
                         Transform(LayoutRows, 1) = Spacing
                         ShearDistribution(LayoutRows, 3) = 0.0#
                         ShearDistribution(LayoutRows, 2) = 0.0#
-                        If ForceValues(LayoutRows) > 0.0# Then
+                        If ForceValues(LayoutRows) > 1.0# Then
                             ' DisplacementValues is overwritten here with the mean of the single
                             ' values.
                             DisplacementValues(LayoutRows) = DisplacementValues(LayoutRows) / ForceValues(LayoutRows)

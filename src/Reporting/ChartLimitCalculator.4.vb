@@ -255,15 +255,15 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                                 _groupIndex = 1
                             End If
                         Next
-                        ' Only subgroups with spread reach here, so _plotWeights can fall below
-                        ' _plotYs when some subgroups are constant. The pooled SD at 480 then
-                        ' leaves those subgroups out, while _plotPoints still counts them.
+                        ' Only subgroups with spread reach the block below, but every subgroup adds
+                        ' its degrees of freedom to _plotWeights, so the pooled SD at 480 counts
+                        ' constant subgroups too.
+                        _plotWeights(Row) += _columnCount - 1
                         If Subgroups(SubgroupIndex).SD > 0.0 Then
                             ' Sample SD with an n - 1 divisor. Example: 2, 4, 6 give mean 4,
                             ' squared deviations summing to 8, SD = sqrt(8 / 2) = 2.
                             Subgroups(SubgroupIndex).SD = Math.Sqrt(Subgroups(SubgroupIndex).SD / (_columnCount - 1))
                             _plotZs(Row) += Subgroups(SubgroupIndex).SD * Subgroups(SubgroupIndex).SD * (_columnCount - 1)
-                            _plotWeights(Row) += _columnCount - 1
                             Call MathHelper.ClampValue(Subgroups(SubgroupIndex).SD, _skewAngle, _rotationAngle)
                             If Row > 0 Then
                                 _tickValues(Row) += Subgroups(SubgroupIndex).SD
@@ -443,10 +443,10 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                                         _groupIndex = 1
                                     End If
                                 Next
+                                _plotWeights(Row) += _columnCount - 1
                                 If Subgroups(SubgroupIndex).SD > 0.0 Then
                                     Subgroups(SubgroupIndex).SD = Math.Sqrt(Subgroups(SubgroupIndex).SD / (_columnCount - 1))
                                     _plotZs(Row) += Subgroups(SubgroupIndex).SD * Subgroups(SubgroupIndex).SD * (_columnCount - 1)
-                                    _plotWeights(Row) += _columnCount - 1
                                     Call MathHelper.ClampValue(Subgroups(SubgroupIndex).SD, _skewAngle, _rotationAngle)
                                     If Row > 0 Then
                                         _tickValues(Row) += Subgroups(SubgroupIndex).SD
@@ -594,7 +594,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                     _matrixB(Row, 1) = _pageMargin
                     _offsetGrid(Row, 3) = 0.0
                     _offsetGrid(Row, 2) = 0.0
-                    If _rawData(Row) > 0.0 Then
+                    If _rawData(Row) > 1.0 Then
                         _residuals(Row) = _residuals(Row) / _rawData(Row)
                         ' One-pass variance: sum of squares minus n times the mean squared, over n
                         ' - 1. Example: 2, 4, 6 give 56 - 3 * 16 = 8, then 8 / 2 = 4, SD 2.

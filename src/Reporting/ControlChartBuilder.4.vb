@@ -291,13 +291,13 @@ Partial Friend NotInheritable Class ControlChartBuilder
 							End If
 						Next
 
-						' A subgroup whose values are all equal has SD 0 and adds nothing to the
-						' pooled sums or the SD total.
+						' A subgroup whose values are all equal has SD 0. It adds its degrees of
+						' freedom to the pooled divisor and nothing to the other sums or the SD total.
+						If CurrentSubgroup > 0 Then _baselineCurve(CurrentSubgroup) += (_loadCaseIndex - 1)
 						If XbarTypes(_chartIndex).SD > 0.0# Then
 							' Sample standard deviation with the n-1 divisor.
 							XbarTypes(_chartIndex).SD = Math.Sqrt(XbarTypes(_chartIndex).SD / (_loadCaseIndex - 1))
 							If CurrentSubgroup > 0 Then _midCurve(CurrentSubgroup) += XbarTypes(_chartIndex).SD * XbarTypes(_chartIndex).SD * (_loadCaseIndex - 1)
-							If CurrentSubgroup > 0 Then _baselineCurve(CurrentSubgroup) += (_loadCaseIndex - 1)
 							MathHelper.ClampValue(XbarTypes(_chartIndex).SD, _sectionWeight, _sectionRadius)
 							If CurrentSubgroup > 0 Then _sectionAreas(CurrentSubgroup) += XbarTypes(_chartIndex).SD
 						End If
@@ -454,10 +454,10 @@ Partial Friend NotInheritable Class ControlChartBuilder
 										_nodeCount = 1
 									End If
 								Next
+								If CurrentSubgroup > 0 Then _baselineCurve(CurrentSubgroup) += (_loadCaseIndex - 1)
 								If XbarTypes(_chartIndex).SD > 0.0# Then
 									XbarTypes(_chartIndex).SD = Math.Sqrt(XbarTypes(_chartIndex).SD / (_loadCaseIndex - 1))
 									If CurrentSubgroup > 0 Then _midCurve(CurrentSubgroup) += XbarTypes(_chartIndex).SD * XbarTypes(_chartIndex).SD * (_loadCaseIndex - 1)
-									If CurrentSubgroup > 0 Then _baselineCurve(CurrentSubgroup) += (_loadCaseIndex - 1)
 									MathHelper.ClampValue(XbarTypes(_chartIndex).SD, _sectionWeight, _sectionRadius)
 									If CurrentSubgroup > 0 Then _sectionAreas(CurrentSubgroup) += XbarTypes(_chartIndex).SD
 								End If
@@ -612,11 +612,13 @@ Partial Friend NotInheritable Class ControlChartBuilder
 						' Rounding can make it slightly negative, so it is floored at zero before
 						' the square root. The result is then divided by c4 for n individual
 						' values.
-						_sectionStresses(CurrentSubgroup, 1) = (_rotations(CurrentSubgroup) - _forceVector(CurrentSubgroup) * _forceVector(CurrentSubgroup) * _displacements(CurrentSubgroup)) / (_displacements(CurrentSubgroup) - 1.0#)
-						If _sectionStresses(CurrentSubgroup, 1) < 0.0# Then _sectionStresses(CurrentSubgroup, 1) = 0.0#
-						_sectionStresses(CurrentSubgroup, 1) = Math.Sqrt(_sectionStresses(CurrentSubgroup, 1))
-						_loadFactor = NormalDistribution.GetC4(_displacements(CurrentSubgroup))
-						_momentMatrix(CurrentSubgroup, 1) = _sectionStresses(CurrentSubgroup, 1) / _loadFactor
+						If _displacements(CurrentSubgroup) > 1.0# Then
+							_sectionStresses(CurrentSubgroup, 1) = (_rotations(CurrentSubgroup) - _forceVector(CurrentSubgroup) * _forceVector(CurrentSubgroup) * _displacements(CurrentSubgroup)) / (_displacements(CurrentSubgroup) - 1.0#)
+							If _sectionStresses(CurrentSubgroup, 1) < 0.0# Then _sectionStresses(CurrentSubgroup, 1) = 0.0#
+							_sectionStresses(CurrentSubgroup, 1) = Math.Sqrt(_sectionStresses(CurrentSubgroup, 1))
+							_loadFactor = NormalDistribution.GetC4(_displacements(CurrentSubgroup))
+							_momentMatrix(CurrentSubgroup, 1) = _sectionStresses(CurrentSubgroup, 1) / _loadFactor
+						End If
 					End If
 				End If
 			End If

@@ -284,11 +284,11 @@ Partial Friend NotInheritable Class ControlChartBuilder2
                                 ElementCount = 1
                             End If
                         Next
+                        If Phase > 0 Then Buffer4(Phase) = Buffer4(Phase) + (ColumnCount - 1)
                         If XbarTypes(TrialCount).SD > 0 Then
                             XbarTypes(TrialCount).SD = Sqrt(XbarTypes(TrialCount).SD / (ColumnCount - 1))
                             If Phase > 0 Then
                                 Buffer3(Phase) = Buffer3(Phase) + XbarTypes(TrialCount).SD * XbarTypes(TrialCount).SD * (ColumnCount - 1)
-                                Buffer4(Phase) = Buffer4(Phase) + (ColumnCount - 1)
                             End If
                             MathHelper.ClampValue(XbarTypes(TrialCount).SD, Damping, Baseline)
                             If Phase > 0 Then Spacings(Phase) = Spacings(Phase) + XbarTypes(TrialCount).SD
@@ -451,11 +451,11 @@ Partial Friend NotInheritable Class ControlChartBuilder2
                                         ElementCount = 1
                                     End If
                                 Next
+                                If Phase > 0 Then Buffer4(Phase) = Buffer4(Phase) + (ColumnCount - 1)
                                 If XbarTypes(TrialCount).SD > 0 Then
                                     XbarTypes(TrialCount).SD = Sqrt(XbarTypes(TrialCount).SD / (ColumnCount - 1))
                                     If Phase > 0 Then
                                         Buffer3(Phase) = Buffer3(Phase) + XbarTypes(TrialCount).SD * XbarTypes(TrialCount).SD * (ColumnCount - 1)
-                                        Buffer4(Phase) = Buffer4(Phase) + (ColumnCount - 1)
                                     End If
                                     MathHelper.ClampValue(XbarTypes(TrialCount).SD, Damping, Baseline)
                                     If Phase > 0 Then Spacings(Phase) = Spacings(Phase) + XbarTypes(TrialCount).SD

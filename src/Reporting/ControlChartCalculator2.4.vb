@@ -281,13 +281,13 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                         _elementCount = 1
                      End If
                   Next
-                  ' A row whose readings are all equal has SD 0. It adds nothing to the pooled
-                  ' sums, _scatterWeights or _gridPositions, but it is still counted in
-                  ' _sortIndices.
+                  ' A row whose readings are all equal has SD 0. It adds its degrees of freedom
+                  ' to _scatterWeights and nothing to the pooled sums or _gridPositions, and it
+                  ' is still counted in _sortIndices.
+                  If _currentSubgroup > 0 Then _scatterWeights(_currentSubgroup) += (_columnCount - 1)
                   If _xbarPoints(_currentIndex).SD > 0.0 Then
                      _xbarPoints(_currentIndex).SD = Math.Sqrt(_xbarPoints(_currentIndex).SD / (_columnCount - 1))
                      _scatterZs(_currentSubgroup) += _xbarPoints(_currentIndex).SD * _xbarPoints(_currentIndex).SD * (_columnCount - 1)
-                     _scatterWeights(_currentSubgroup) += (_columnCount - 1)
                      Call MathHelper.ClampValue(_xbarPoints(_currentIndex).SD, _troughValue, _peakValue)
                      If _currentSubgroup > 0 Then _gridPositions(_currentSubgroup) += _xbarPoints(_currentIndex).SD
                   End If
@@ -451,10 +451,10 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                               _elementCount = 1
                            End If
                         Next
+                        If _currentSubgroup > 0 Then _scatterWeights(_currentSubgroup) += (_columnCount - 1)
                         If _xbarPoints(_currentIndex).SD > 0.0 Then
                            _xbarPoints(_currentIndex).SD = Math.Sqrt(_xbarPoints(_currentIndex).SD / (_columnCount - 1))
                            _scatterZs(_currentSubgroup) += _xbarPoints(_currentIndex).SD * _xbarPoints(_currentIndex).SD * (_columnCount - 1)
-                           _scatterWeights(_currentSubgroup) += (_columnCount - 1)
                            Call MathHelper.ClampValue(_xbarPoints(_currentIndex).SD, _troughValue, _peakValue)
                            If _currentSubgroup > 0 Then _gridPositions(_currentSubgroup) += _xbarPoints(_currentIndex).SD
                         End If
@@ -582,7 +582,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                _massMatrix(_currentSubgroup, 1) = _capacityRatio
                _gridDeltas(_currentSubgroup, 3) = 0.0
                _gridDeltas(_currentSubgroup, 2) = 0.0
-               If _plotXValues(_currentSubgroup) > 0 Then
+               If _plotXValues(_currentSubgroup) > 1 Then
                   _plotZValues(_currentSubgroup) = _plotZValues(_currentSubgroup) / _plotXValues(_currentSubgroup)
                   ' Sample variance is (sum of squares - n * mean^2) / (n - 1), and negatives from
                   ' rounding are cut to 0. Values 2, 4, 6 give 56 - 3*16 = 8, then 8 / 2 = 4, so

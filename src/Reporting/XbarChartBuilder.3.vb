@@ -334,7 +334,8 @@ Partial Friend NotInheritable Class XbarChartBuilder
 
 						Next
 						' A subgroup whose values are all equal skips this block. It still adds to
-						' _xValues and _yValues, but not to _zValues, _wValues or _rulerPositions.
+						' _xValues, _yValues and _wValues, but not to _zValues or _rulerPositions.
+						If ColumnIndex > 0 Then _wValues(ColumnIndex) += (_nodeCount - 1)
 						If ChartTypes(_barCount).SD > 0.0 Then
 
 							' This is the sample standard deviation with n-1. For values 2, 4, 6
@@ -343,10 +344,9 @@ Partial Friend NotInheritable Class XbarChartBuilder
 							ChartTypes(_barCount).SD = Sqrt(ChartTypes(_barCount).SD / (_nodeCount - 1))
 							If ColumnIndex > 0 Then
 								' SD² times (n-1) gives back the sum of squared deviations, so
-								' _zValues / _wValues is a pooled variance over subgroups with
-								' nonzero spread.
+								' _zValues / _wValues is the pooled variance of all the
+								' subgroups.
 								_zValues(ColumnIndex) += (ChartTypes(_barCount).SD * ChartTypes(_barCount).SD * (_nodeCount - 1))
-								_wValues(ColumnIndex) += (_nodeCount - 1)
 							End If
 
 							MathHelper.ClampValue(ChartTypes(_barCount).SD, _sectionRadius, _sectionModulus)
@@ -550,12 +550,12 @@ Partial Friend NotInheritable Class XbarChartBuilder
 								Next
 
 
+								If ColumnIndex > 0 Then _wValues(ColumnIndex) = _wValues(ColumnIndex) + (_nodeCount - 1)
 								If ChartTypes(_barCount).SD > 0.0 Then
 									ChartTypes(_barCount).SD = Sqrt(ChartTypes(_barCount).SD / (_nodeCount - 1))
 
 									If ColumnIndex > 0 Then
 										_zValues(ColumnIndex) = _zValues(ColumnIndex) + (ChartTypes(_barCount).SD * ChartTypes(_barCount).SD * (_nodeCount - 1))
-										_wValues(ColumnIndex) = _wValues(ColumnIndex) + (_nodeCount - 1)
 									End If
 
 									MathHelper.ClampValue(ChartTypes(_barCount).SD, _sectionRadius, _sectionModulus)
@@ -712,7 +712,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 
 					_sectionGrid(ColumnIndex, 3) = 0
 					_sectionGrid(ColumnIndex, 2) = 0
-					If _stressValues(ColumnIndex) > 0.0 Then
+					If _stressValues(ColumnIndex) > 1.0 Then
 
 						_displacementValues(ColumnIndex) = _displacementValues(ColumnIndex) / _stressValues(ColumnIndex)
 

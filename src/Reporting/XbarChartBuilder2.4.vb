@@ -255,15 +255,15 @@ If ChartParameters.InputType = 0 Then
 						_groupIndex = 1
 					End If
 				Next _pageWidth
+				_plotWeights(ChartIndex) += _columnCount - 1
 				If ChartStatistics(PointIndex).SD > 0.0 Then
 					' Sample standard deviation with n - 1. For example, values 2, 4 and 6 have
 					' mean 4 and squared deviations summing to 8, so the SD is sqrt(8 / 2) = 2.
 					ChartStatistics(PointIndex).SD = Math.Sqrt(ChartStatistics(PointIndex).SD / (_columnCount - 1))
 					' These two sums add SD² × (n - 1) and n - 1 per subgroup, giving a pooled SD
 					' later. For example, SD 2 with n = 3 and SD 1 with n = 2 give sqrt((8 + 1) /
-					' 3), about 1.73. A subgroup whose values are all equal adds nothing here.
+					' 3), about 1.73. A subgroup whose values are all equal adds only its n - 1.
 					_plotZValues(ChartIndex) += ChartStatistics(PointIndex).SD * ChartStatistics(PointIndex).SD * (_columnCount - 1)
-					_plotWeights(ChartIndex) += _columnCount - 1
 					MathHelper.ClampValue(ChartStatistics(PointIndex).SD, _sectionOffset, _sectionHeight)
 					If ChartIndex > 0 Then
 						_rulerMarks(ChartIndex) += ChartStatistics(PointIndex).SD
@@ -411,10 +411,10 @@ Else
 								_groupIndex = 1
 							End If
 						Next _pageWidth
+						_plotWeights(ChartIndex) += _columnCount - 1
 						If ChartStatistics(PointIndex).SD > 0.0 Then
 							ChartStatistics(PointIndex).SD = Math.Sqrt(ChartStatistics(PointIndex).SD / (_columnCount - 1))
 							_plotZValues(ChartIndex) += ChartStatistics(PointIndex).SD * ChartStatistics(PointIndex).SD * (_columnCount - 1)
-							_plotWeights(ChartIndex) += _columnCount - 1
 							MathHelper.ClampValue(ChartStatistics(PointIndex).SD, _sectionOffset, _sectionHeight)
 							If ChartIndex > 0 Then
 								_rulerMarks(ChartIndex) += ChartStatistics(PointIndex).SD
@@ -534,7 +534,7 @@ For ChartIndex = 1 To RowCount
 			_covarianceMatrix(ChartIndex, 1) = _scaleOffset
 			_sectionGrid(ChartIndex, 3) = 0.0
 			_sectionGrid(ChartIndex, 2) = 0.0
-			If _histogramBins(ChartIndex) > 0.0 Then
+			If _histogramBins(ChartIndex) > 1.0 Then
 				_rankedValues(ChartIndex) = _rankedValues(ChartIndex) / _histogramBins(ChartIndex)
 				' Variance of single values is (Σx² - n·mean²) / (n - 1). For example, 2, 4 and 6
 				' give (56 - 48) / 2 = 4, so the SD is 2. A small negative result from rounding is

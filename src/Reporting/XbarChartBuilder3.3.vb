@@ -340,9 +340,10 @@ Namespace Reporting
                                 End If
                             Next
 
-                            ' A subgroup whose values are all equal keeps SD 0. It then adds
-                            ' nothing to ThirdScatter, FourthScatter or PeakValues, although it
-                            ' was already counted in ItemOrder.
+                            ' A subgroup whose values are all equal keeps SD 0. It then adds only
+                            ' its n - 1 to FourthScatter and nothing to ThirdScatter or PeakValues,
+                            ' although it was already counted in ItemOrder.
+                            FourthScatter(FirstSection) += (ColumnCount - 1)
                             If BarTypes(_subgroupIndex).SD > 0 Then
                                 ' This is the sample SD with n - 1. Values 2, 4, 6 have mean 4 and
                                 ' sum of squares 8, so SD = sqrt(8 / 2) = 2.
@@ -352,7 +353,6 @@ Namespace Reporting
                                 ' the pooled variance. Subgroups (2,4,6) and (1,3) give (8 + 2) /
                                 ' (2 + 1) = 3.33.
                                 ThirdScatter(FirstSection) += BarTypes(_subgroupIndex).SD * BarTypes(_subgroupIndex).SD * (ColumnCount - 1)
-                                FourthScatter(FirstSection) += (ColumnCount - 1)
 
                                 MathHelper.ClampValue(BarTypes(_subgroupIndex).SD, FifthPeak, FourthPeak)
                                 If FirstSection > 0 Then PeakValues(FirstSection) += BarTypes(_subgroupIndex).SD
@@ -552,11 +552,11 @@ Namespace Reporting
                                         End If
                                     Next
 
+                                    FourthScatter(FirstSection) += (ColumnCount - 1)
                                     If BarTypes(_subgroupIndex).SD > 0 Then
 
                                         BarTypes(_subgroupIndex).SD = Math.Sqrt(BarTypes(_subgroupIndex).SD / (ColumnCount - 1))
                                         ThirdScatter(FirstSection) += BarTypes(_subgroupIndex).SD * BarTypes(_subgroupIndex).SD * (ColumnCount - 1)
-                                        FourthScatter(FirstSection) += (ColumnCount - 1)
 
                                         MathHelper.ClampValue(BarTypes(_subgroupIndex).SD, FifthPeak, FourthPeak)
                                         If FirstSection > 0 Then PeakValues(FirstSection) += BarTypes(_subgroupIndex).SD
@@ -739,7 +739,7 @@ Namespace Reporting
                         GridWeights(FirstSection, 1) = WeightFactor
                         ThirdGrid(FirstSection, 3) = 0.0#
                         ThirdGrid(FirstSection, 2) = 0.0#
-                        If FirstSeries(FirstSection) > 0.0# Then
+                        If FirstSeries(FirstSection) > 1.0# Then
                             ThirdSeries(FirstSection) = ThirdSeries(FirstSection) / FirstSeries(FirstSection)
                             ' This is the sample variance from running sums, (sum of squares - n *
                             ' mean squared) / (n - 1). Values 2, 4, 6 give (56 - 3 * 16) / 2 = 4,
