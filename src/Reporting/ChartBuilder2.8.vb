@@ -85,22 +85,22 @@ Partial Friend NotInheritable Class ChartBuilder2
                         ' Half-width of one zone band. For example, a centre of 10, an upper limit
                         ' of 16 and PrimaryMult 3 give 2, so k = 3, 2, 1 draw bands 4–16, 6–14 and
                         ' 8–12.
-                        temp = (XBars(Column).Rprilimits.Upper - ChartParams.rcenter(XBars(Column).Segment)) / ChartParams.PrimaryMult
+                        temp = (XBars(Column).Rprilimits.Upper - ChartParams.rcenter(Math.Abs(XBars(Column).Segment))) / ChartParams.PrimaryMult
                     Else
                         ' With a multiplier of zero or less, all three zone lines fall on the
                         ' centre line.
                         temp = 0
                     End If
 
-                    tv1 = MathHelper.ComputeLength(ChartParams.rcenter(XBars(Column).Segment) + temp * k, 0)
-                    tv2 = MathHelper.ComputeLength(ChartParams.rcenter(XBars(Column).Segment) + temp * (-1 * k), 0)
+                    tv1 = MathHelper.ComputeLength(ChartParams.rcenter(Math.Abs(XBars(Column).Segment)) + temp * k, 0)
+                    tv2 = MathHelper.ComputeLength(ChartParams.rcenter(Math.Abs(XBars(Column).Segment)) + temp * (-1 * k), 0)
 
                     DensityPlotTypes.AddPlotPoint(Column, tv2, tv1, LP(j).Groups(1))
                     j = j + 1
                 Next k
 
 
-                DensityPlotTypes.AddPlotPoint(Column, ChartParams.rcenter(XBars(Column).Segment), LP(2).Groups(1))
+                DensityPlotTypes.AddPlotPoint(Column, ChartParams.rcenter(Math.Abs(XBars(Column).Segment)), LP(2).Groups(1))
 
             Next Column
             ' GroupCount and Level are reused here as the row numbers at the two ends of the trend
@@ -128,8 +128,8 @@ Partial Friend NotInheritable Class ChartBuilder2
             Dim valuecent(0 To 2) As Double
             ' The trend value is arbar + brbar × row, using each end's segment. For example, arbar
             ' 2, brbar 0.5 and rows 1 and 20 give 2.5 and 12.
-            valuecent(1) = ChartParams.arbar(XBars(stoprowposition).Segment) + ChartParams.brbar(XBars(stoprowposition).Segment) * GroupCount
-            valuecent(2) = ChartParams.arbar(XBars(ChartParams.obscount).Segment) + ChartParams.brbar(XBars(ChartParams.obscount).Segment) * Level
+            valuecent(1) = ChartParams.arbar(Math.Abs(XBars(stoprowposition).Segment)) + ChartParams.brbar(Math.Abs(XBars(stoprowposition).Segment)) * GroupCount
+            valuecent(2) = ChartParams.arbar(Math.Abs(XBars(ChartParams.obscount).Segment)) + ChartParams.brbar(Math.Abs(XBars(ChartParams.obscount).Segment)) * Level
             If True Then
                 ' Only the two end points go into LP(3), so the trend line is drawn as a straight
                 ' line between them.

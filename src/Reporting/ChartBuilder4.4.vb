@@ -202,10 +202,10 @@ Partial Friend NotInheritable Class ChartBuilder4
 		    ' The trend line is axbar + bxbar * x, using the segments of the first and last
 		    ' subgroups. With a=5, b=0.2, ExtraOffset 1 and ExtraLength 20 it runs from 5.2 to
 		    ' 9.0, drawn at x=1 and x=obscount.
-		    lims(1) = QcParams.axbar(XbarItems(1).Segment) + _
-		              QcParams.bxbar(XbarItems(1).Segment) * ExtraOffset
-		    lims(2) = QcParams.axbar(XbarItems(QcParams.obscount).Segment) + _
-		             QcParams.bxbar(XbarItems(QcParams.obscount).Segment) * ExtraLength
+		    lims(1) = QcParams.axbar(Math.Abs(XbarItems(1).Segment)) + _
+		              QcParams.bxbar(Math.Abs(XbarItems(1).Segment)) * ExtraOffset
+		    lims(2) = QcParams.axbar(Math.Abs(XbarItems(QcParams.obscount).Segment)) + _
+		             QcParams.bxbar(Math.Abs(XbarItems(QcParams.obscount).Segment)) * ExtraLength
 
 			Call DensityPlotTypes.AddPlotPoint(1.0#, lims(1), _
 			                          QCPlotLineArray(3).Groups(1))

@@ -89,18 +89,18 @@ Partial Friend NotInheritable Class ChartCalculator
                 ' line kinds get i = 3, 2, 1 in that order.
                 For i = 3 To 1 Step -1
                     If Parameters.PrimaryMult > 0 Then
-                        x = (Bars(CurrentIndex).Rprilimits.Upper - Parameters.rcenter(Bars(CurrentIndex).Segment)) / Parameters.PrimaryMult
+                        x = (Bars(CurrentIndex).Rprilimits.Upper - Parameters.rcenter(Math.Abs(Bars(CurrentIndex).Segment))) / Parameters.PrimaryMult
                     Else
                         ' With no positive multiplier all three bands collapse onto the center
                         ' line.
                         x = 0
                     End If
-                    xe = MathHelper.ComputeLength(Parameters.rcenter(Bars(CurrentIndex).Segment) + x * i, 0)
-                    lim = MathHelper.ComputeLength(Parameters.rcenter(Bars(CurrentIndex).Segment) + x * -i, 0)
+                    xe = MathHelper.ComputeLength(Parameters.rcenter(Math.Abs(Bars(CurrentIndex).Segment)) + x * i, 0)
+                    lim = MathHelper.ComputeLength(Parameters.rcenter(Math.Abs(Bars(CurrentIndex).Segment)) + x * -i, 0)
                     DensityPlotTypes.AddPlotPoint(CurrentIndex, lim, xe, xn2(j).Groups(1))
                     j = CType(CInt(j) + 1, DensityPlotTypes.PlotLineKind)
                 Next i
-                DensityPlotTypes.AddPlotPoint(CurrentIndex, Parameters.rcenter(Bars(CurrentIndex).Segment), xn2(2).Groups(1))
+                DensityPlotTypes.AddPlotPoint(CurrentIndex, Parameters.rcenter(Math.Abs(Bars(CurrentIndex).Segment)), xn2(2).Groups(1))
             Next
             ' Any method outside 0 to 5 leaves SectionIndex and EndRow as they were.
             Select Case Parameters.CalcRows.Method
@@ -130,8 +130,8 @@ Partial Friend NotInheritable Class ChartCalculator
             ' The trend is a + b·row, using the segment coefficients of the first plotted and the
             ' last subgroup, e.g. a = 2, b = 0.5, row 1 gives 2.5. Only the two end points are
             ' added, so the trend is drawn as one straight segment.
-            yy(1) = Parameters.arbar(Bars(i1).Segment) + Parameters.brbar(Bars(i1).Segment) * SectionIndex
-            yy(2) = Parameters.arbar(Bars(Parameters.obscount).Segment) + Parameters.brbar(Bars(Parameters.obscount).Segment) * EndRow
+            yy(1) = Parameters.arbar(Math.Abs(Bars(i1).Segment)) + Parameters.brbar(Math.Abs(Bars(i1).Segment)) * SectionIndex
+            yy(2) = Parameters.arbar(Math.Abs(Bars(Parameters.obscount).Segment)) + Parameters.brbar(Math.Abs(Bars(Parameters.obscount).Segment)) * EndRow
             DensityPlotTypes.AddPlotPoint(i1, yy(1), xn2(3).Groups(1))
             DensityPlotTypes.AddPlotPoint(Parameters.obscount, yy(2), xn2(3).Groups(1))
             If Parameters.RangeChart = 0 Then

@@ -124,8 +124,8 @@ Namespace Reporting
 				' The trend line a + b·row is evaluated at the first and last rows chosen above
 				' but drawn at x = 1 and x = obscount. Each end uses its own subgroup's segment
 				' coefficients.
-				Ytemp(1) = Parameters.axbar(Subgroups(1).Segment) + Parameters.bxbar(Subgroups(1).Segment) * Code
-				Ytemp(2) = Parameters.axbar(Subgroups(Parameters.obscount).Segment) + Parameters.bxbar(Subgroups(Parameters.obscount).Segment) * LastRow
+				Ytemp(1) = Parameters.axbar(Math.Abs(Subgroups(1).Segment)) + Parameters.bxbar(Math.Abs(Subgroups(1).Segment)) * Code
+				Ytemp(2) = Parameters.axbar(Math.Abs(Subgroups(Parameters.obscount).Segment)) + Parameters.bxbar(Math.Abs(Subgroups(Parameters.obscount).Segment)) * LastRow
 				DensityPlotTypes.AddPlotPoint(1.0, Ytemp(1), vArr(3).Groups(1))
 				DensityPlotTypes.AddPlotPoint(CDbl(Parameters.obscount), Ytemp(2), vArr(3).Groups(1))
 				'

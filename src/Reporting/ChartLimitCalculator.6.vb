@@ -52,7 +52,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                                            LineData(4).Groups(1))
                 End If
 
-                DensityPlotTypes.AddPlotPoint(SubgroupIndex, Parameters.XCenter(Subgroups(SubgroupIndex).Segment), LineData(2).Groups(1))
+                DensityPlotTypes.AddPlotPoint(SubgroupIndex, Parameters.XCenter(Math.Abs(Subgroups(SubgroupIndex).Segment)), LineData(2).Groups(1))
 
             Next SubgroupIndex
 

@@ -89,16 +89,16 @@ Partial Friend NotInheritable Class ControlChartBuilder
 				' the bands are 0–12, 2–10 and 4–8.
 				For i = 3 To 1 Step -1
 					If Parameters.PrimaryMult > 0 Then
-						Divisor = (XbarTypes(_chartIndex).Rprilimits.Upper - Parameters.rcenter(XbarTypes(_chartIndex).Segment)) / Parameters.PrimaryMult
+						Divisor = (XbarTypes(_chartIndex).Rprilimits.Upper - Parameters.rcenter(Math.Abs(XbarTypes(_chartIndex).Segment))) / Parameters.PrimaryMult
 					Else
 						Divisor = 0
 					End If
-					upperLine = MathHelper.ComputeLength(Parameters.rcenter(XbarTypes(_chartIndex).Segment) + Divisor * i, 0)
-					lowerLine = MathHelper.ComputeLength(Parameters.rcenter(XbarTypes(_chartIndex).Segment) + Divisor * -i, 0)
+					upperLine = MathHelper.ComputeLength(Parameters.rcenter(Math.Abs(XbarTypes(_chartIndex).Segment)) + Divisor * i, 0)
+					lowerLine = MathHelper.ComputeLength(Parameters.rcenter(Math.Abs(XbarTypes(_chartIndex).Segment)) + Divisor * -i, 0)
 					DensityPlotTypes.AddPlotPoint(_chartIndex, lowerLine, upperLine, Ydat(lineKind).Groups(1))
 					lineKind = lineKind + 1
 				Next
-				DensityPlotTypes.AddPlotPoint(_chartIndex, Parameters.rcenter(XbarTypes(_chartIndex).Segment), Ydat(2).Groups(1))
+				DensityPlotTypes.AddPlotPoint(_chartIndex, Parameters.rcenter(Math.Abs(XbarTypes(_chartIndex).Segment)), Ydat(2).Groups(1))
 			Next
 			' These rows are the x values the trend line is evaluated at, not the plotted subgroup
 			' indices.
@@ -125,8 +125,8 @@ Partial Friend NotInheritable Class ControlChartBuilder
 			ReDim fs(2)
 			' The trend line is a + b × row, using the coefficients of the segment of the first
 			' and last plotted subgroups. For example, arbar 5, brbar 0.1 and _firstRow 10 give 6.
-			fs(1) = Parameters.arbar(XbarTypes(index1).Segment) + Parameters.brbar(XbarTypes(index1).Segment) * _firstRow
-			fs(2) = Parameters.arbar(XbarTypes(Parameters.obscount).Segment) + Parameters.brbar(XbarTypes(Parameters.obscount).Segment) * _lastRow
+			fs(1) = Parameters.arbar(Math.Abs(XbarTypes(index1).Segment)) + Parameters.brbar(Math.Abs(XbarTypes(index1).Segment)) * _firstRow
+			fs(2) = Parameters.arbar(Math.Abs(XbarTypes(Parameters.obscount).Segment)) + Parameters.brbar(Math.Abs(XbarTypes(Parameters.obscount).Segment)) * _lastRow
 			DensityPlotTypes.AddPlotPoint(index1, fs(1), Ydat(3).Groups(1))
 			DensityPlotTypes.AddPlotPoint(Parameters.obscount, fs(2), Ydat(3).Groups(1))
 			If Parameters.RangeChart = 0 Then

@@ -89,7 +89,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 						lk += 1
 					Next k
 				End With
-				PlotDrawing.AddPlotPoint(TrialCount, _chartParams.rcenter(XbarTypes(TrialCount).Segment), jl(2).Groups(1))
+				PlotDrawing.AddPlotPoint(TrialCount, _chartParams.rcenter(Math.Abs(XbarTypes(TrialCount).Segment)), jl(2).Groups(1))
 			Next TrialCount
 			' A Method outside 0 to 5 leaves _firstRow and _lastRow at their previous values.
 			Select Case _chartParams.CalcRows.Method
@@ -115,8 +115,8 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 			Dim h(2) As Double
 			' The trend line runs from _firstRow to _lastRow using each end's segment
 			' coefficients. With arbar 2, brbar 0.1 and rows 1 to 50, it goes from 2.1 to 7.0.
-			h(1) = _chartParams.arbar(XbarTypes(e).Segment) + _chartParams.brbar(XbarTypes(e).Segment) * _firstRow
-			h(2) = _chartParams.arbar(XbarTypes(_chartParams.obscount).Segment) + _chartParams.brbar(XbarTypes(_chartParams.obscount).Segment) * _lastRow
+			h(1) = _chartParams.arbar(Math.Abs(XbarTypes(e).Segment)) + _chartParams.brbar(Math.Abs(XbarTypes(e).Segment)) * _firstRow
+			h(2) = _chartParams.arbar(Math.Abs(XbarTypes(_chartParams.obscount).Segment)) + _chartParams.brbar(Math.Abs(XbarTypes(_chartParams.obscount).Segment)) * _lastRow
 			PlotDrawing.AddPlotPoint(e, h(1), jl(3).Groups(1))
 			PlotDrawing.AddPlotPoint(_chartParams.obscount, h(2), jl(3).Groups(1))
 			If _chartParams.RangeChart = 0 Then

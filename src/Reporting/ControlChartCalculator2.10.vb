@@ -70,12 +70,12 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                 ' PrimaryMult of zero or below, all three bands collapse onto the center.
                 For k = 3 To 1 Step -1
                     If _chartParams.PrimaryMult > 0 Then
-                        sigmaStep = (_xbarPoints(_currentIndex).Rprilimits.Upper - _chartParams.rcenter(_xbarPoints(_currentIndex).Segment)) / _chartParams.PrimaryMult
+                        sigmaStep = (_xbarPoints(_currentIndex).Rprilimits.Upper - _chartParams.rcenter(Math.Abs(_xbarPoints(_currentIndex).Segment))) / _chartParams.PrimaryMult
                     Else
                         sigmaStep = 0
                     End If
-                    upperLine = MathHelper.ComputeLength(_chartParams.rcenter(_xbarPoints(_currentIndex).Segment) + sigmaStep * k, 0)
-                    lowerLine = MathHelper.ComputeLength(_chartParams.rcenter(_xbarPoints(_currentIndex).Segment) + sigmaStep * -k, 0)
+                    upperLine = MathHelper.ComputeLength(_chartParams.rcenter(Math.Abs(_xbarPoints(_currentIndex).Segment)) + sigmaStep * k, 0)
+                    lowerLine = MathHelper.ComputeLength(_chartParams.rcenter(Math.Abs(_xbarPoints(_currentIndex).Segment)) + sigmaStep * -k, 0)
                     ' QCPlotData is indexed by the numeric value of lineKind, which restarts at
                     ' Start for every point, so each point appends to the same three series. Start
                     ' plus 2 must stay within 0 to 9.
@@ -83,7 +83,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                     lineKind += 1
                 Next k
 
-                PlotDrawing.AddPlotPoint(_currentIndex, _chartParams.rcenter(_xbarPoints(_currentIndex).Segment), QCPlotData(2).Groups(1))
+                PlotDrawing.AddPlotPoint(_currentIndex, _chartParams.rcenter(Math.Abs(_xbarPoints(_currentIndex).Segment)), QCPlotData(2).Groups(1))
             Next
             ' This sets the row window for the trend line. Any method not listed leaves _firstRow
             ' and _lastRow at their previous values.
@@ -113,8 +113,8 @@ Partial Friend NotInheritable Class ControlChartCalculator2
             ' plotted points. For example, arbar 2 and brbar 0.1 over rows 1 to 50 give 2.1 to
             ' 7.0. Its heights come from data row numbers, but it is drawn between plot positions
             ' 1 and obscount.
-            h(1) = _chartParams.arbar(_xbarPoints(1).Segment) + _chartParams.brbar(_xbarPoints(1).Segment) * _firstRow
-            h(2) = _chartParams.arbar(_xbarPoints(_chartParams.obscount).Segment) + _chartParams.brbar(_xbarPoints(_chartParams.obscount).Segment) * _lastRow
+            h(1) = _chartParams.arbar(Math.Abs(_xbarPoints(1).Segment)) + _chartParams.brbar(Math.Abs(_xbarPoints(1).Segment)) * _firstRow
+            h(2) = _chartParams.arbar(Math.Abs(_xbarPoints(_chartParams.obscount).Segment)) + _chartParams.brbar(Math.Abs(_xbarPoints(_chartParams.obscount).Segment)) * _lastRow
 
             PlotDrawing.AddPlotPoint(1, h(1), QCPlotData(3).Groups(1))
             PlotDrawing.AddPlotPoint(_chartParams.obscount, h(2), QCPlotData(3).Groups(1))
@@ -183,7 +183,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                 If (_chartParams.PrimaryFlag <> ChartModels.PrimaryFlagTypes.No) Then
                     PlotDrawing.AddPlotPoint(_currentIndex, _xbarPoints(_currentIndex).ErLimits.Lower, _xbarPoints(_currentIndex).ErLimits.Upper, QCPlotData(4).Groups(1))
                 End If
-                PlotDrawing.AddPlotPoint(_currentIndex, _chartParams.rcenter(_xbarPoints(_currentIndex).Segment), QCPlotData(2).Groups(1))
+                PlotDrawing.AddPlotPoint(_currentIndex, _chartParams.rcenter(Math.Abs(_xbarPoints(_currentIndex).Segment)), QCPlotData(2).Groups(1))
             Next
 
             'Label Substitutes

@@ -220,17 +220,17 @@ Partial Friend NotInheritable Class XbarChartBuilder
                 ' collapses all three lines onto the center.
                 For m = 3 To 1 Step -1
                     If _chartParams.PrimaryMult > 0 Then
-                        k = (ChartTypes(_barCount).Rprilimits.Upper - _chartParams.rcenter(ChartTypes(_barCount).Segment)) / _chartParams.PrimaryMult
+                        k = (ChartTypes(_barCount).Rprilimits.Upper - _chartParams.rcenter(Math.Abs(ChartTypes(_barCount).Segment))) / _chartParams.PrimaryMult
                     Else
                         k = 0
                     End If
-                    hibound = MathHelper.ComputeLength(_chartParams.rcenter(ChartTypes(_barCount).Segment) + k * m, 0)
-                    lowbound = MathHelper.ComputeLength(_chartParams.rcenter(ChartTypes(_barCount).Segment) - k * m, 0)
+                    hibound = MathHelper.ComputeLength(_chartParams.rcenter(Math.Abs(ChartTypes(_barCount).Segment)) + k * m, 0)
+                    lowbound = MathHelper.ComputeLength(_chartParams.rcenter(Math.Abs(ChartTypes(_barCount).Segment)) - k * m, 0)
                     PlotDrawing.AddPlotPoint(_barCount, lowbound, hibound, nullchar(lineKind).Groups(1))
                     lineKind += 1
                 Next m
 
-                PlotDrawing.AddPlotPoint(_barCount, _chartParams.rcenter(ChartTypes(_barCount).Segment), nullchar(2).Groups(1))
+                PlotDrawing.AddPlotPoint(_barCount, _chartParams.rcenter(Math.Abs(ChartTypes(_barCount).Segment)), nullchar(2).Groups(1))
             Next
 			
             ' This follows the same row selection as the X-bar chart, so both trend lines cover
@@ -258,8 +258,8 @@ Partial Friend NotInheritable Class XbarChartBuilder
             Dim arbars(2) As Double
             ' Two trend points, at the first and last subgroup, taken from each end's own segment
             ' coefficients.
-            arbars(1) = _chartParams.arbar(ChartTypes(1).Segment) + _chartParams.brbar(ChartTypes(1).Segment) * _firstRow
-            arbars(2) = _chartParams.arbar(ChartTypes(_chartParams.obscount).Segment) + _chartParams.brbar(ChartTypes(_chartParams.obscount).Segment) * _factorCount
+            arbars(1) = _chartParams.arbar(Math.Abs(ChartTypes(1).Segment)) + _chartParams.brbar(Math.Abs(ChartTypes(1).Segment)) * _firstRow
+            arbars(2) = _chartParams.arbar(Math.Abs(ChartTypes(_chartParams.obscount).Segment)) + _chartParams.brbar(Math.Abs(ChartTypes(_chartParams.obscount).Segment)) * _factorCount
             PlotDrawing.AddPlotPoint(1, arbars(1), nullchar(3).Groups(1))
             PlotDrawing.AddPlotPoint(_chartParams.obscount, arbars(2), nullchar(3).Groups(1))
 

@@ -37,7 +37,7 @@ Namespace Reporting
                     If ChartParameters.PrimaryFlag <> 0 Then DensityPlotTypes.AddPlotPoint(PointIndex, ChartStatistics(PointIndex).ExLimits.Lower, ChartStatistics(PointIndex).ExLimits.Upper, Labels(4).Groups(1))
                     ' The centre is looked up by each point's segment, so the centre line can step
                     ' where the segment changes.
-                    DensityPlotTypes.AddPlotPoint(PointIndex, ChartParameters.XCenter(ChartStatistics(PointIndex).Segment), Labels(2).Groups(1))
+                    DensityPlotTypes.AddPlotPoint(PointIndex, ChartParameters.XCenter(Math.Abs(ChartStatistics(PointIndex).Segment)), Labels(2).Groups(1))
 
                 Next PointIndex
 
@@ -103,7 +103,7 @@ Namespace Reporting
                         DensityPlotTypes.AddXbarPoints(PointIndex, ChartStatistics(PointIndex).EwmaRbar, -1.7E+308, -1.7E+308, ChartStatistics(PointIndex).EwmaRbar > ChartStatistics(PointIndex).ErLimits.Upper Or ChartStatistics(PointIndex).EwmaRbar < ChartStatistics(PointIndex).ErLimits.Lower, Labels(1).Groups(1), ChartStatistics(PointIndex).Rruns, RunLabels(PointIndex), SegmentLabels(PointIndex))
                     End If
                     If ChartParameters.PrimaryFlag <> 0 Then DensityPlotTypes.AddPlotPoint(PointIndex, ChartStatistics(PointIndex).ErLimits.Lower, ChartStatistics(PointIndex).ErLimits.Upper, Labels(4).Groups(1))
-                    DensityPlotTypes.AddPlotPoint(PointIndex, ChartParameters.rcenter(ChartStatistics(PointIndex).Segment), Labels(2).Groups(1))
+                    DensityPlotTypes.AddPlotPoint(PointIndex, ChartParameters.rcenter(Math.Abs(ChartStatistics(PointIndex).Segment)), Labels(2).Groups(1))
 
                 Next PointIndex
 

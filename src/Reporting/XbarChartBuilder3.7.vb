@@ -95,19 +95,19 @@ Partial Friend NotInheritable Class XbarChartBuilder3
 						' Upper 12, center 6 and PrimaryMult 3, the width is 2, so the zones are
 						' 0..12, 2..10 and 4..8. When PrimaryMult is not above zero, every zone
 						' collapses onto the center line.
-						dk1 = (BarTypes(_subgroupIndex).Rprilimits.Upper - _chartParams.rcenter(BarTypes(_subgroupIndex).Segment)) / _chartParams.PrimaryMult
+						dk1 = (BarTypes(_subgroupIndex).Rprilimits.Upper - _chartParams.rcenter(Math.Abs(BarTypes(_subgroupIndex).Segment))) / _chartParams.PrimaryMult
 					Else
 						dk1 = 0.0#
 					End If
 
-					upper = MathHelper.ComputeLength(_chartParams.rcenter(BarTypes(_subgroupIndex).Segment) + (dk1 * K), 0.0#)
-					lower = MathHelper.ComputeLength(_chartParams.rcenter(BarTypes(_subgroupIndex).Segment) + (dk1 * (-K)), 0.0#)
+					upper = MathHelper.ComputeLength(_chartParams.rcenter(Math.Abs(BarTypes(_subgroupIndex).Segment)) + (dk1 * K), 0.0#)
+					lower = MathHelper.ComputeLength(_chartParams.rcenter(Math.Abs(BarTypes(_subgroupIndex).Segment)) + (dk1 * (-K)), 0.0#)
 					DensityPlotTypes.AddPlotPoint(_subgroupIndex, lower, upper, pPage(plotnum).Groups(1))
 					plotnum = CType(CInt(plotnum) + 1, DensityPlotTypes.PlotLineKind)
 				Next K
 
 				'center line
-				DensityPlotTypes.AddPlotPoint(_subgroupIndex, _chartParams.rcenter(BarTypes(_subgroupIndex).Segment), pPage(2).Groups(1))
+				DensityPlotTypes.AddPlotPoint(_subgroupIndex, _chartParams.rcenter(Math.Abs(BarTypes(_subgroupIndex).Segment)), pPage(2).Groups(1))
 			Next
 
 			' Any other Method leaves FirstCount and ColorIndex at their earlier values.
@@ -147,8 +147,8 @@ Partial Friend NotInheritable Class XbarChartBuilder3
 			' Each trend endpoint is arbar + brbar * x for its segment, with x taken from
 			' FirstCount or ColorIndex. For example, with arbar 2, brbar 0.5 and FirstCount 4, the
 			' value is 4. The endpoint is placed at subgroup lowp2 or obscount.
-			xscl(1) = _chartParams.arbar(BarTypes(lowp2).Segment) + (_chartParams.brbar(BarTypes(lowp2).Segment) * FirstCount)
-			xscl(2) = _chartParams.arbar(BarTypes(_chartParams.obscount).Segment) + (_chartParams.brbar(BarTypes(_chartParams.obscount).Segment) * ColorIndex)
+			xscl(1) = _chartParams.arbar(Math.Abs(BarTypes(lowp2).Segment)) + (_chartParams.brbar(Math.Abs(BarTypes(lowp2).Segment)) * FirstCount)
+			xscl(2) = _chartParams.arbar(Math.Abs(BarTypes(_chartParams.obscount).Segment)) + (_chartParams.brbar(Math.Abs(BarTypes(_chartParams.obscount).Segment)) * ColorIndex)
 			DensityPlotTypes.AddPlotPoint(lowp2, xscl(1), pPage(3).Groups(1))
 			DensityPlotTypes.AddPlotPoint(_chartParams.obscount, xscl(2), pPage(3).Groups(1))
 

@@ -100,8 +100,8 @@ Namespace Reporting
                     Dim MeanLine(2) As Double
                     ' Each end uses the intercept and slope of its own subgroup's segment. With a
                     ' = 5, b = 0.5 and Cursor = 1, the start is 5.5.
-                    MeanLine(1) = QcParams.axbar(XBars(1).Segment) + QcParams.bxbar(XBars(1).Segment) * Cursor
-                    MeanLine(2) = QcParams.axbar(XBars(QcParams.obscount).Segment) + QcParams.bxbar(XBars(QcParams.obscount).Segment) * Capacity
+                    MeanLine(1) = QcParams.axbar(Math.Abs(XBars(1).Segment)) + QcParams.bxbar(Math.Abs(XBars(1).Segment)) * Cursor
+                    MeanLine(2) = QcParams.axbar(Math.Abs(XBars(QcParams.obscount).Segment)) + QcParams.bxbar(Math.Abs(XBars(QcParams.obscount).Segment)) * Capacity
                     Call DensityPlotTypes.AddPlotPoint(1, MeanLine(1), LPD(3).Groups(1)) : Call DensityPlotTypes.AddPlotPoint(CDbl(QcParams.obscount), MeanLine(2), LPD(3).Groups(1))
 
                     Dim SLimits(2) As Double

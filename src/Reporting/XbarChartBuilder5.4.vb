@@ -124,8 +124,8 @@ Namespace Reporting
                 TempLimitDouble = New Double(2) {}
                 ' The trend line is a + b * row for the segment of the first and of the last
                 ' subgroup. With a = 5, b = 0.1 and rows 1 to 50, its ends are 5.1 and 10.
-                TempLimitDouble(1) = _chartParams.axbar(_xbarData(1).Segment) + _chartParams.bxbar(_xbarData(1).Segment) * _firstRow
-                TempLimitDouble(2) = _chartParams.axbar(_xbarData(_chartParams.obscount).Segment) + _chartParams.bxbar(_xbarData(_chartParams.obscount).Segment) * _lagCount
+                TempLimitDouble(1) = _chartParams.axbar(Math.Abs(_xbarData(1).Segment)) + _chartParams.bxbar(Math.Abs(_xbarData(1).Segment)) * _firstRow
+                TempLimitDouble(2) = _chartParams.axbar(Math.Abs(_xbarData(_chartParams.obscount).Segment)) + _chartParams.bxbar(Math.Abs(_xbarData(_chartParams.obscount).Segment)) * _lagCount
 
                 DensityPlotTypes.AddPlotPoint(1, TempLimitDouble(1), data(3).Groups(1))
                 DensityPlotTypes.AddPlotPoint(_chartParams.obscount, TempLimitDouble(2), data(3).Groups(1))
