@@ -538,8 +538,10 @@ Partial Friend NotInheritable Class ChartBuilder2
                 Select Case ChartParams.CalcRows.Method
                     Case 0, 1, 2, 3
                     Case 4
+                        ChartParams.CalcRows.RowKeepMethod = 1
                         Label = StringTable.GetString(920577) & Records(221).stvalue(0) & StringTable.GetString(920592) & Records(222).stvalue(0)
                     Case 5
+                        ChartParams.CalcRows.RowKeepMethod = 1
                         Label = StringTable.GetString(920577) & Records(223).stvalue(0) & StringTable.GetString(920609) & Records(224).stvalue(0)
                 End Select
             Else

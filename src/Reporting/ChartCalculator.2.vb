@@ -541,8 +541,10 @@ Namespace Reporting
                     Select Case Parameters.CalcRows.Method
                         Case 0, 1, 2, 3
                         Case 4
+                            Parameters.CalcRows.RowKeepMethod = 1
                             OutputFormat = StringTable.GetString(920577) & ResultItems(221).Values(0) & StringTable.GetString(920592) & ResultItems(222).Values(0)
                         Case 5
+                            Parameters.CalcRows.RowKeepMethod = 1
                             OutputFormat = StringTable.GetString(920577) & ResultItems(223).Values(0) & StringTable.GetString(920609) & ResultItems(224).Values(0)
                     End Select
                 Else 'Else Do not REQUEST INDIVIDUAL DATA

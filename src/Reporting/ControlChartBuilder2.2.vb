@@ -501,8 +501,10 @@ Partial Friend NotInheritable Class ControlChartBuilder2
                     Case 2
                     Case 3
                     Case 4
+                        _chartParams.CalcRows.RowKeepMethod = 1
                         Caption = StringTable.GetString(920577) & Items(221).Values(0) & StringTable.GetString(920592) & Items(222).Values(0)
                     Case 5
+                        _chartParams.CalcRows.RowKeepMethod = 1
                         Caption = StringTable.GetString(920577) & Items(223).Values(0) & StringTable.GetString(920609) & Items(224).Values(0)
                 End Select
             Else
