@@ -615,7 +615,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
                     ' / (n - 1). For example, 2, 4, 6 give (56 - 48) / 2 = 4, so s = 2. A negative
                     ' result from rounding is clamped to 0 before the square root. GridH then
                     ' corrects s by c4(n).
-                    If ScatterX(Phase) > 0 Then
+                    If ScatterX(Phase) > 1 Then
                         ScatterZ(Phase) = ScatterZ(Phase) / ScatterX(Phase)
                         GridE(Phase, 1) = (ScatterY(Phase) - ScatterZ(Phase) * ScatterZ(Phase) * ScatterX(Phase)) / (ScatterX(Phase) - 1)
                         If GridE(Phase, 1) < 0 Then GridE(Phase, 1) = 0
