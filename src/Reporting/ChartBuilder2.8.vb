@@ -116,7 +116,7 @@ Partial Friend NotInheritable Class ChartBuilder2
                     GroupCount = 1
                     Level = ChartParams.obscount
                 Case 3
-                    GroupCount = ChartParams.ChartRows.Last - ChartParams.ChartRows.N
+                    GroupCount = ChartParams.ChartRows.Last - ChartParams.ChartRows.N + 1
                     Level = ChartParams.ChartRows.Last
                 Case 4
                     GroupCount = XBars(1).Row

@@ -187,7 +187,7 @@ Partial Friend NotInheritable Class ChartBuilder4
 		            ExtraOffset = 1
 		            ExtraLength = QcParams.obscount
 		        Case 3
-		            ExtraOffset = QcParams.ChartRows.Last - QcParams.ChartRows.N
+		            ExtraOffset = QcParams.ChartRows.Last - QcParams.ChartRows.N + 1
 		            ExtraLength = QcParams.ChartRows.Last
 		        Case 4
 		            ExtraOffset = XbarItems(1).Row

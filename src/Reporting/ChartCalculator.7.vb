@@ -101,7 +101,7 @@ Namespace Reporting
                         SectionIndex = 1
                         EndRow = Parameters.obscount
                     Case 3
-                        SectionIndex = Parameters.ChartRows.Last - Parameters.ChartRows.N
+                        SectionIndex = Parameters.ChartRows.Last - Parameters.ChartRows.N + 1
                         EndRow = Parameters.ChartRows.Last
                     Case 4
                         SectionIndex = Bars(1).Row

@@ -110,8 +110,8 @@ Namespace Reporting
 					Code = 1
 					LastRow = Parameters.obscount
 				ElseIf Parameters.CalcRows.Method = 3 Then
-					' Method 3 starts N rows before the last row.
-					Code = Parameters.ChartRows.Last - Parameters.ChartRows.N
+					' Method 3 starts N - 1 rows before the last row.
+					Code = Parameters.ChartRows.Last - Parameters.ChartRows.N + 1
 					LastRow = Parameters.ChartRows.Last
 				ElseIf Parameters.CalcRows.Method = 4 Then
 					Code = Subgroups(1).Row

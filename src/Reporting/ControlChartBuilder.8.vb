@@ -113,7 +113,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
 					_firstRow = 1
 					_lastRow = Parameters.obscount
 				Case NowMethod.lastsetofn
-					_firstRow = Parameters.ChartRows.Last - Parameters.ChartRows.N
+					_firstRow = Parameters.ChartRows.Last - Parameters.ChartRows.N + 1
 					_lastRow = Parameters.ChartRows.Last
 				Case NowMethod.FirstNrows
 					_firstRow = XbarTypes(1).Row

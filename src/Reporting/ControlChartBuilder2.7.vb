@@ -113,9 +113,8 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 					_firstRow = 1
 					_lastRow = _chartParams.obscount
 				Case 3
-					' This window spans N + 1 rows. For example, Last 50 and N 10 give rows 40 to
-					' 50.
-					_firstRow = _chartParams.ChartRows.Last - _chartParams.ChartRows.N
+					' This window spans N rows. For example, Last 50 and N 10 give rows 41 to 50.
+					_firstRow = _chartParams.ChartRows.Last - _chartParams.ChartRows.N + 1
 					_lastRow = _chartParams.ChartRows.Last
 				Case 4
 					_firstRow = XbarTypes(1).Row

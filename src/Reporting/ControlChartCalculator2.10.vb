@@ -98,7 +98,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                     _firstRow = 1
                     _lastRow = _chartParams.obscount
                 Case ChartModels.CalcRowsTypes.LastNRows
-                    _firstRow = _chartParams.ChartRows.Last - _chartParams.ChartRows.N
+                    _firstRow = _chartParams.ChartRows.Last - _chartParams.ChartRows.N + 1
                     _lastRow = _chartParams.ChartRows.Last
                 Case ChartModels.CalcRowsTypes.SelectedRowsFromGrid
                     _firstRow = _xbarPoints(1).Row
@@ -171,7 +171,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
             For _currentIndex = 1 To _chartParams.obscount
                 If _chartParams.PrimaryFlag = ChartModels.PrimaryFlagTypes.No Then
                     PlotDrawing.AddXbarPoints(_currentIndex, _xbarPoints(_currentIndex).EwmaRbar, -1.7E+308, -1.7E+308, True, QCPlotData(1).Groups(1),
-                                    _xbarPoints(_currentIndex).Xruns, _pointLabels(_currentIndex), _columnNames(_currentIndex))
+                                    _xbarPoints(_currentIndex).Rruns, _pointLabels(_currentIndex), _columnNames(_currentIndex))
                 Else
                     ' Same strict outside test, here against ErLimits.
                     PlotDrawing.AddXbarPoints(_currentIndex, _xbarPoints(_currentIndex).EwmaRbar, -1.7E+308, -1.7E+308,

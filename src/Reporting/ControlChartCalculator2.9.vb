@@ -190,7 +190,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                 Case 2
                     _firstRow = 1 : _lastRow = _chartParams.obscount
                 Case 3
-                    _firstRow = _chartParams.ChartRows.Last - _chartParams.ChartRows.N
+                    _firstRow = _chartParams.ChartRows.Last - _chartParams.ChartRows.N + 1
                     _lastRow = _chartParams.ChartRows.Last
                 Case 4
                     _firstRow = _xbarPoints(1).Row

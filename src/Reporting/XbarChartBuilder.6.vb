@@ -101,8 +101,8 @@ Partial Friend NotInheritable Class XbarChartBuilder
                     _firstRow = 1
                     _factorCount = _chartParams.obscount
                 Case 3
-                    ' This is the start of the last N rows. For example, Last 50 and N 20 give 30.
-                    _firstRow = _chartParams.ChartRows.Last - _chartParams.ChartRows.N
+                    ' This is the start of the last N rows. For example, Last 50 and N 20 give 31.
+                    _firstRow = _chartParams.ChartRows.Last - _chartParams.ChartRows.N + 1
                     _factorCount = _chartParams.ChartRows.Last
                 Case 4
                     _firstRow = ChartTypes(1).Row
@@ -246,7 +246,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
                     _firstRow = 1
                     _factorCount = _chartParams.obscount
                 Case 3
-                    _firstRow = _chartParams.ChartRows.Last - _chartParams.ChartRows.N
+                    _firstRow = _chartParams.ChartRows.Last - _chartParams.ChartRows.N + 1
                     _factorCount = _chartParams.ChartRows.Last
                 Case 4
                     _firstRow = ChartTypes(1).Row

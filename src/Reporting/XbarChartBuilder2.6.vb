@@ -96,7 +96,7 @@ Namespace Reporting
                 e = 85
                 For PointIndex = 1 To ChartParameters.obscount
                     If ChartParameters.PrimaryFlag = 0 Then
-                        DensityPlotTypes.AddXbarPoints(PointIndex, ChartStatistics(PointIndex).EwmaRbar, -1.7E+308, -1.7E+308, True, Labels(1).Groups(1), ChartStatistics(PointIndex).Xruns, RunLabels(PointIndex), SegmentLabels(PointIndex))
+                        DensityPlotTypes.AddXbarPoints(PointIndex, ChartStatistics(PointIndex).EwmaRbar, -1.7E+308, -1.7E+308, True, Labels(1).Groups(1), ChartStatistics(PointIndex).Rruns, RunLabels(PointIndex), SegmentLabels(PointIndex))
 
                     Else
                         'Check for a bad point.

@@ -88,7 +88,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
           FirstCount = 1
           ColorIndex = _chartParams.obscount
         Case 3
-          FirstCount = _chartParams.ChartRows.Last - _chartParams.ChartRows.N
+          FirstCount = _chartParams.ChartRows.Last - _chartParams.ChartRows.N + 1
           ColorIndex = _chartParams.ChartRows.Last
         Case 4
           FirstCount = BarTypes(1).Row

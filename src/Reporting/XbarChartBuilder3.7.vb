@@ -129,7 +129,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
 
 				Case 3
 					'last n points
-					FirstCount = _chartParams.ChartRows.Last - _chartParams.ChartRows.N
+					FirstCount = _chartParams.ChartRows.Last - _chartParams.ChartRows.N + 1
 					ColorIndex = _chartParams.ChartRows.Last
 
 				Case 4

@@ -111,7 +111,7 @@ Namespace Reporting
                         _firstRow = 1
                         _lagCount = _chartParams.obscount
                     Case 3
-                        _firstRow = _chartParams.ChartRows.Last - _chartParams.ChartRows.N
+                        _firstRow = _chartParams.ChartRows.Last - _chartParams.ChartRows.N + 1
                         _lagCount = _chartParams.ChartRows.Last
                     Case 4
                         _firstRow = _xbarData(1).Row
