@@ -34,8 +34,10 @@ Namespace Reporting
                 observed = _chartParams.Freq(Columns, cls)
                 expectedTotal += expected
                 observedTotal += observed
-                pooledExpected += expected
-                pooledObserved += observed
+                If folded = 0 Then
+                    pooledExpected += expected
+                    pooledObserved += observed
+                End If
                 If expectedTotal / count > 0.95 And folded = 0 Then
                     pooledExpected += count - expectedTotal
                     pooledObserved += count - observedTotal

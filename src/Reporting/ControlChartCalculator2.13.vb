@@ -124,8 +124,10 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                 _shearAreaX = _modulusY / _chartParams.capcount(_currentSubgroup)
                 ' _scatterLeft (expected) and _scatterRight (observed) pool adjacent intervals
                 ' until the pooled expected count exceeds 5.
-                _scatterLeft = _scatterLeft + _stiffnessScale
-                _scatterRight = _scatterRight + _chartParams.Freq(_currentSubgroup, _blockIndex)
+                If (_breakCount2 = 0) Then
+                    _scatterLeft = _scatterLeft + _stiffnessScale
+                    _scatterRight = _scatterRight + _chartParams.Freq(_currentSubgroup, _blockIndex)
+                End If
                 ' The first time the cumulative expected fraction passes 0.95, everything not yet
                 ' reached is folded into the current pool. The rest is capcount minus the running
                 ' totals, which already include this block.
