@@ -837,9 +837,9 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
             ' 2.326, an Rbar of 4.652 gives a sigma of 2.
             Compliance(Columns, 2) = Covariance(Columns, 2) / Eccentricity
             Compliance(Columns, 3) = Weighting(Columns, 3) / Span
-            ' Column 1 takes Weighting(seg,1) with no constant applied, so any division by the C4
-            ' factor in the single-value branch is overwritten here.
-            Compliance(Columns, 1) = Weighting(Columns, 1)
+            ' Column 1 takes Weighting(seg,1) with no constant applied, except for single values,
+            ' whose sigma the single-value branch already divided by the C4 factor.
+            If _chartParams.MaxCount > 1 Then Compliance(Columns, 1) = Weighting(Columns, 1)
 
             For ColumnNumber = 1 To 3
                 _decimals(Columns, ColumnNumber) = Compliance(Columns, ColumnNumber)

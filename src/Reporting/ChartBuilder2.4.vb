@@ -779,7 +779,7 @@ Namespace Reporting
                 ' Sigma is derived back from the centre lines. Example: R-bar 4.65 / d2 2.326 ≈ 2.
                 Surface(SampleIndex, 2) = Jacobian(SampleIndex, 2) / Density
                 Surface(SampleIndex, 3) = Tensor(SampleIndex, 3) / Load
-                Surface(SampleIndex, 1) = Tensor(SampleIndex, 1)
+                If ChartParams.MaxCount > 1 Then Surface(SampleIndex, 1) = Tensor(SampleIndex, 1)
 
                 For Index1 = 1 To 3
                     Plane(SampleIndex, Index1) = Surface(SampleIndex, Index1)

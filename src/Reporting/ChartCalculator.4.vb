@@ -696,7 +696,7 @@ Namespace Reporting
                 ' 1.128 and sigma is about 2.216.
                 GridWeights(LayoutRows, 2) = Transform(LayoutRows, 2) / SampleFactor
                 GridWeights(LayoutRows, 3) = ShearDistribution(LayoutRows, 3) / PreviousSumB
-                GridWeights(LayoutRows, 1) = ShearDistribution(LayoutRows, 1)
+                If Parameters.MaxCount > 1 Then GridWeights(LayoutRows, 1) = ShearDistribution(LayoutRows, 1)
 
                 For RowCount = 1 To 3
                     SigmaFactorTable(LayoutRows, RowCount) = GridWeights(LayoutRows, RowCount)

@@ -675,7 +675,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
             ' the SD bias factor. Example: Rbar 4 with a factor of 2 gives sigma 2.
             _sectionGridB(Row, 2) = _matrixB(Row, 2) / PrevRangeValue
             _sectionGridB(Row, 3) = _offsetGrid(Row, 3) / LastCenter
-            _sectionGridB(Row, 1) = _offsetGrid(Row, 1)
+            If Parameters.MaxCount > 1 Then _sectionGridB(Row, 1) = _offsetGrid(Row, 1)
             For _seriesCount = 1 To 3
                 ScaleMatrix(Row, _seriesCount) = _sectionGridB(Row, _seriesCount)
                 MeanMatrix(Row, _seriesCount) = _offsetGrid(Row, _seriesCount)

@@ -688,7 +688,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
 			' is Sbar/c4. For example, Rbar 4.652 with d2 2.326 (n = 5) gives 2.0.
 			_momentMatrix(CurrentSubgroup, 2) = _massMatrix(CurrentSubgroup, 2) / BaseValue
 			_momentMatrix(CurrentSubgroup, 3) = _sectionStresses(CurrentSubgroup, 3) / CurrentMean
-			_momentMatrix(CurrentSubgroup, 1) = _sectionStresses(CurrentSubgroup, 1)
+			If Parameters.MaxCount > 1 Then _momentMatrix(CurrentSubgroup, 1) = _sectionStresses(CurrentSubgroup, 1)
 			For _rowCount = 1 To 3
 				Scales(CurrentSubgroup, _rowCount) = _momentMatrix(CurrentSubgroup, _rowCount)
 				BottomValues(CurrentSubgroup, _rowCount) = _sectionStresses(CurrentSubgroup, _rowCount)

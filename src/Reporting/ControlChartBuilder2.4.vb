@@ -704,7 +704,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
             ' already holds a sigma.
             GridH(Phase, 2) = _correlationMatrix(Phase, 2) / Beta
             GridH(Phase, 3) = GridE(Phase, 3) / Area
-            GridH(Phase, 1) = GridE(Phase, 1)
+            If _chartParams.MaxCount > 1 Then GridH(Phase, 1) = GridE(Phase, 1)
             For PageNumber = 1 To 3
                 GridG(Phase, PageNumber) = GridH(Phase, PageNumber)
                 GridD(Phase, PageNumber) = GridE(Phase, PageNumber)

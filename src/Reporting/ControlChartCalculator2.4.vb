@@ -255,7 +255,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                   If _columnCount < _chartParams.mincount(_currentSubgroup) Then _chartParams.mincount(_currentSubgroup) = _columnCount
                End If
                If _columnCount > _chartParams.MaxCount Then _chartParams.MaxCount = _columnCount
-               If _columnCount > _scatterGroups(_currentSubgroup) Then _scatterGroups(_currentSubgroup) = _columnCount
+               If _currentSubgroup > 0 AndAlso _columnCount > _scatterGroups(_currentSubgroup) Then _scatterGroups(_currentSubgroup) = _columnCount
                If _currentSubgroup > 0 Then _rankIndices(_currentSubgroup) += 1
                ' A standard deviation needs at least two readings and uses an n-1 divisor.
                ' Readings 4, 5, 9 with mean 6 give squares 4, 1, 9 = 14, then 14 / 2 = 7, so SD is
@@ -287,7 +287,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                   If _currentSubgroup > 0 Then _scatterWeights(_currentSubgroup) += (_columnCount - 1)
                   If _xbarPoints(_currentIndex).SD > 0.0 Then
                      _xbarPoints(_currentIndex).SD = Math.Sqrt(_xbarPoints(_currentIndex).SD / (_columnCount - 1))
-                     _scatterZs(_currentSubgroup) += _xbarPoints(_currentIndex).SD * _xbarPoints(_currentIndex).SD * (_columnCount - 1)
+                     If _currentSubgroup > 0 Then _scatterZs(_currentSubgroup) += _xbarPoints(_currentIndex).SD * _xbarPoints(_currentIndex).SD * (_columnCount - 1)
                      Call MathHelper.ClampValue(_xbarPoints(_currentIndex).SD, _troughValue, _peakValue)
                      If _currentSubgroup > 0 Then _gridPositions(_currentSubgroup) += _xbarPoints(_currentIndex).SD
                   End If
@@ -431,7 +431,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                         If _columnCount < _chartParams.mincount(_currentSubgroup) Then _chartParams.mincount(_currentSubgroup) = _columnCount
                      End If
                      If _columnCount > _chartParams.MaxCount Then _chartParams.MaxCount = _columnCount
-                     If _columnCount > _scatterGroups(_currentSubgroup) Then _scatterGroups(_currentSubgroup) = _columnCount
+                     If _currentSubgroup > 0 AndAlso _columnCount > _scatterGroups(_currentSubgroup) Then _scatterGroups(_currentSubgroup) = _columnCount
                      If _currentSubgroup > 0 Then _rankIndices(_currentSubgroup) += 1
                      If _columnCount > 1 Then
                         If _currentSubgroup > 0 Then _sortIndices(_currentSubgroup) += 1
@@ -454,7 +454,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                         If _currentSubgroup > 0 Then _scatterWeights(_currentSubgroup) += (_columnCount - 1)
                         If _xbarPoints(_currentIndex).SD > 0.0 Then
                            _xbarPoints(_currentIndex).SD = Math.Sqrt(_xbarPoints(_currentIndex).SD / (_columnCount - 1))
-                           _scatterZs(_currentSubgroup) += _xbarPoints(_currentIndex).SD * _xbarPoints(_currentIndex).SD * (_columnCount - 1)
+                           If _currentSubgroup > 0 Then _scatterZs(_currentSubgroup) += _xbarPoints(_currentIndex).SD * _xbarPoints(_currentIndex).SD * (_columnCount - 1)
                            Call MathHelper.ClampValue(_xbarPoints(_currentIndex).SD, _troughValue, _peakValue)
                            If _currentSubgroup > 0 Then _gridPositions(_currentSubgroup) += _xbarPoints(_currentIndex).SD
                         End If
@@ -512,7 +512,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
          ' are taken.
          If _scatterYs(_currentSubgroup) > 1.0# Then
             _scatterValues(_currentSubgroup) = _scatterXs(_currentSubgroup) / _scatterYs(_currentSubgroup)
-            If _bayCount = 1 Then
+            If _bayCount = 1 AndAlso _scatterWeights(_currentSubgroup) > 0 Then
                _strainTable(_currentSubgroup, 1) = Math.Sqrt(_scatterZs(_currentSubgroup) / _scatterWeights(_currentSubgroup))
             End If
          Else
@@ -658,7 +658,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
          ' by the c4 constant.
          _strainTable(_currentSubgroup, 2) = _massMatrix(_currentSubgroup, 2) / _baselineEstimate
          _strainTable(_currentSubgroup, 3) = _gridDeltas(_currentSubgroup, 3) / _axialLoad
-         _strainTable(_currentSubgroup, 1) = _gridDeltas(_currentSubgroup, 1)
+         If _chartParams.MaxCount > 1 Then _strainTable(_currentSubgroup, 1) = _gridDeltas(_currentSubgroup, 1)
          For _rawDataIndex = 1 To 3
             _auxiliaryValues(_currentSubgroup, _rawDataIndex) = _strainTable(_currentSubgroup, _rawDataIndex)
             _altCenterMatrix(_currentSubgroup, _rawDataIndex) = _gridDeltas(_currentSubgroup, _rawDataIndex)

@@ -797,7 +797,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 			' individual SD, 2 is Rbar/d2, and 3 is sbar/c4.
 			_plotGridY(ColumnIndex, 2) = _massMatrix(ColumnIndex, 2) / BaseSpread
 			_plotGridY(ColumnIndex, 3) = _sectionGrid(ColumnIndex, 3) / BaseCenter
-			_plotGridY(ColumnIndex, 1) = _sectionGrid(ColumnIndex, 1)
+			If _chartParams.MaxCount > 1 Then _plotGridY(ColumnIndex, 1) = _sectionGrid(ColumnIndex, 1)
 
 			For _panelIndex = 1 To 3
 				SigmaMultiplierTable(ColumnIndex, _panelIndex) = _plotGridY(ColumnIndex, _panelIndex)

@@ -827,7 +827,7 @@ Namespace Reporting
                 ' c4. For n = 5, d2 = 2.326, so Rbar 4.652 gives sigma 2.
                 SecondMatrix(FirstSection, 2) = GridWeights(FirstSection, 2) / SigmaBase
                 SecondMatrix(FirstSection, 3) = ThirdGrid(FirstSection, 3) / BaseCenter
-                SecondMatrix(FirstSection, 1) = ThirdGrid(FirstSection, 1)
+                If _chartParams.MaxCount > 1 Then SecondMatrix(FirstSection, 1) = ThirdGrid(FirstSection, 1)
 
                 For RunCount = 1 To 3
                     FirstMatrix(FirstSection, RunCount) = SecondMatrix(FirstSection, RunCount)
