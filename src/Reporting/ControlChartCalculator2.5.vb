@@ -128,21 +128,21 @@ Partial Friend NotInheritable Class ControlChartCalculator2
 						' process capabilty and other statistic
 
 						If _xbarPoints(_currentIndex).xbar >= _plotMinX And _xbarPoints(_currentIndex).xbar <= _scatterHeight Then
-							' Sums are only updated when an earlier in-control value exists. The
-							' first in-control value of the segment only serves as the predecessor
-							' for the moving range.
+							' The moving range is only updated when an earlier in-control value
+							' exists. The first in-control value of the segment serves as the
+							' predecessor for the moving range.
 							If _plotMaxX <> -1.7E+308 And _levelValue <> -1.7E+308 Then
 								_ppCount = _ppCount + 1
 								_dampingMatrix = _dampingMatrix + Math.Abs(_plotMaxX - _levelValue) '' summation of successive difference for estimating
-								_filterCount = _filterCount + 1
-								_meanValue = _meanValue + _xbarPoints(_currentIndex).xbar * _xbarPoints(_currentIndex).Count
-								_areaGross = _areaGross + _xbarPoints(_currentIndex).Count
-								If _xbarPoints(_currentIndex).SD > 0 Then
-									_gridStep = _gridStep + _xbarPoints(_currentIndex).SD
-								End If
-								_scatterMax = _scatterMax + _xbarPoints(_currentIndex).SSTotal
-								_scatterMin = _scatterMin + _xbarPoints(_currentIndex).SsTotalCount
 							End If
+							_filterCount = _filterCount + 1
+							_meanValue = _meanValue + _xbarPoints(_currentIndex).xbar * _xbarPoints(_currentIndex).Count
+							_areaGross = _areaGross + _xbarPoints(_currentIndex).Count
+							If _xbarPoints(_currentIndex).SD > 0 Then
+								_gridStep = _gridStep + _xbarPoints(_currentIndex).SD
+							End If
+							_scatterMax = _scatterMax + _xbarPoints(_currentIndex).SSTotal
+							_scatterMin = _scatterMin + _xbarPoints(_currentIndex).SsTotalCount
 						Else
 							' An out-of-limit value is blanked, so the predecessor stays the last
 							' in-control value.
@@ -286,7 +286,8 @@ Partial Friend NotInheritable Class ControlChartCalculator2
 					_plotZValues(_currentSubgroup) = _plotZValues(_currentSubgroup) / _plotXValues(_currentSubgroup)
 					' Sample variance is (Σx² − n·mean²)/(n−1). For example, the values 2, 4 and 6
 					' give (56 − 48)/2 = 4, so the SD is 2.
-					_scatterSpacing = ((_plotYValues(_currentSubgroup) - _plotZValues(_currentSubgroup) * _plotZValues(_currentSubgroup) *
+					_scatterSpacing = 0
+					If _plotXValues(_currentSubgroup) > 1 Then _scatterSpacing = ((_plotYValues(_currentSubgroup) - _plotZValues(_currentSubgroup) * _plotZValues(_currentSubgroup) *
 							   _plotXValues(_currentSubgroup)) / (_plotXValues(_currentSubgroup) - 1))
 					_scatterSpacing = Math.Sqrt(_scatterSpacing)
 					' Dividing by c4 for n removes the bias of the sample SD.
