@@ -234,7 +234,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                     End If
 
                     'Cpk CI
-                    If _chartParams.capcount(Columns) > 1 Then
+                    If _chartParams.capcount(Columns) > 1 AndAlso _chartParams.capcount(Columns) <> 3 Then
                         Temperature = _chartParams.capcount(Columns) - 1
                         ' This is a normal-approximation variance for Cpk, with Temperature = n -
                         ' 1. The first term scales with Cpk squared and the second shrinks as n

@@ -26,6 +26,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
             _chartParams.cl4upper(_currentSubgroup) = _chartParams.Mean(_currentSubgroup) + 4 * _chartParams.Sigma(_currentSubgroup)
 
             _chartParams.capcount(_currentSubgroup) = 0
+            _qcRecordCount = 0
             For _currentIndex = 1 To _chartParams.obscount
                 ' Every 1000th point yields to the UI and posts the point number, so long runs
                 ' stay responsive.
@@ -81,7 +82,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                                 End If
                                 _blockValues(_qcRecordCount) = _blockRatio
                                 _chartParams.capcount(_currentSubgroup) = _chartParams.capcount(_currentSubgroup) + 1
-                                If _chartParams.Sigma(_currentSubgroup) > 0 Then _blockWidth = (_blockRatio - _chartParams.Mean(_currentSubgroup)) / _chartParams.Sigma(_currentSubgroup)
+                                If _chartParams.Sigma(_currentSubgroup) > 0 Then _blockWidth = (_blockRatio - _chartParams.Mean(_currentSubgroup)) / _chartParams.Sigma(_currentSubgroup) Else _blockWidth = 0
                                 ' Bin is floor(z + 5.5), clamped to 2..8. For example, z = 0 gives
                                 ' 550 \ 100 = 5, z = -1.2 gives 430 \ 100 = 4, and anything below
                                 ' -2.5 sigma falls to 2, so the end bins catch the tails.
@@ -157,7 +158,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                     Else
                         _chartParams.cpk(_currentSubgroup) = _chartParams.cpk2(_currentSubgroup)
                     End If
-                    If _chartParams.capcount(_currentSubgroup) > 1 Then
+                    If _chartParams.capcount(_currentSubgroup) > 1 AndAlso _chartParams.capcount(_currentSubgroup) <> 3 Then
                         _inertiaY = _chartParams.capcount(_currentSubgroup) - 1
                         ' This is the approximate variance of Cpk for n = capcount. Its first
                         ' denominator is positive only when capcount exceeds 3.
