@@ -144,7 +144,7 @@ Module ControlChartRules
                    value = xbars(idx).SD
                 End If
             End Select
-            If value <> -1.7E+308 Then
+            If (xbars(idx).Count > 0 Or statKind = 99) And value <> -1.7E+308 Then
                dx = xbars(idx).Row - rowMean : value = value - valueMean
                sxx = sxx + dx * dx : sxy = sxy + dx * value
                syy = syy + value * value
@@ -259,7 +259,7 @@ Module ControlChartRules
                ' first member.
                idx = row - k + 1
                If idx > 0 Then
-                  If Math.Abs(xbars(idx).Segment) = segment Then
+                  If Math.Abs(xbars(idx).Segment) = segment And xbars(idx).Count > 0 Then
                      maCount += 1
                      maSum += xbars(idx).xbar
                   End If
