@@ -327,7 +327,7 @@ ReadCurveOption:
 				AxisLabel = StringTable.GetString(1279106)
 				GoTo ShowMessage
 			End If
-			If DefaultPointStyle.VariableCount = 1 Then
+			If DefaultPointStyle.VariableCount >= 2 Then
 				DefaultPointStyle.PartialFactors = New Factors.FactorType(1) {}
 				CellWriter.ReadVariables(Sections(5).Col(0), 0, 0, DefaultPointStyle.PartialCount, DefaultPointStyle.PartialFactors)
 				If DefaultPointStyle.PartialCount >= 1 Then
