@@ -25,7 +25,7 @@ Partial Friend NotInheritable Class CorrelationCalculator
 
         For FirstColumn = 1 To DefaultPointStyle.RowCount
 
-            If LastRow Mod 50 = 0 Then ProgressReporter.DoEvents2()
+            If FirstColumn Mod 50 = 0 Then ProgressReporter.DoEvents2()
             'Deleted rows
             If Not FilterEngine.IsRowAllowed(FirstColumn) Then Continue For
 
@@ -320,7 +320,7 @@ Partial Friend NotInheritable Class CorrelationCalculator
                             Else
                                 Axes(ScaleX).CountsB(ColumnWidth, MaxX) = Axes(ScaleX).CountsB(ColumnWidth, MaxX) + Series(MinX).Weight
                                 If ColumnWidth <> MaxX Then
-                                    Axes(ScaleX).CountsA(MaxX, ColumnWidth) = Axes(ScaleX).CountsA(ColumnWidth, MaxX)
+                                    Axes(ScaleX).CountsB(MaxX, ColumnWidth) = Axes(ScaleX).CountsB(ColumnWidth, MaxX)
                                 End If
                             End If
                         End If
@@ -413,6 +413,7 @@ Partial Friend NotInheritable Class CorrelationCalculator
             ScaleX = Series(MinX).StrataIndex
             For ColumnWidth = 1 To DefaultPointStyle.SetSize
                 For MaxX = ColumnWidth To DefaultPointStyle.SetSize
+                    If Series(MinX).Data(ColumnWidth) = -1.7E+308 Or Series(MinX).Data(MaxX) = -1.7E+308 Then Continue For
                     With Axes(ScaleX)
                         If Series(MinX).Group = 0.0R Then
                             ' These are weighted sums; the next loop turns MeanX and MeanY into
@@ -455,6 +456,7 @@ Partial Friend NotInheritable Class CorrelationCalculator
             ScaleX = Series(MinX).StrataIndex
             For ColumnWidth = 1 To DefaultPointStyle.SetSize
                 For MaxX = ColumnWidth To DefaultPointStyle.SetSize
+                    If Series(MinX).Data(ColumnWidth) = -1.7E+308 Or Series(MinX).Data(MaxX) = -1.7E+308 Then Continue For
                     'Get the SD and Var from the SS
                     If Series(MinX).Group = 0.0R Then
                         With Axes(ScaleX)
