@@ -671,10 +671,10 @@ L1:     Cursor.Current = Cursors.Default
             lastPartialVar = numVars + rowIndex - 1
             ProgressReporter.DoEvents2()
             For varA = 1 To lastPartialVar
-                MatrixPrinter.MapToBlockIndex(varA, rowIndex, akRow, akCol)
+                MatrixPrinter.MapToBlockIndex(varA, rowIndex + numVars, akRow, akCol)
                 For varB = varA To lastPartialVar
                     MatrixPrinter.MapToBlockIndex(varB, varA, cellRow, cellCol)
-                    MatrixPrinter.MapToBlockIndex(varB, rowIndex, bkRow, bkCol)
+                    MatrixPrinter.MapToBlockIndex(varB, rowIndex + numVars, bkRow, bkCol)
                     ' A cell is updated only when all three pairs it depends on had data.
                     If pairCounts(cellRow, cellCol) > 0 Then
                         If pairCounts(bkRow, bkCol) > 0 Then
