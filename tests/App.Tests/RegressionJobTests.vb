@@ -75,6 +75,31 @@ Public Class RegressionJobTests
     End Sub
 
     ''' <summary>
+    ''' The same geometric regression chosen by forward selection (cell 11 at 1): C2 enters, and the
+    ''' chosen model's pseudo R-squared is the fit's own (LL - LL0) / (LLsat - LL0) = 0.383725.
+    ''' </summary>
+    <Fact>
+    Public Sub GeometricRegressionChosenByForwardSelection()
+        Dim rows()() As String = {({"0", "0", "1", "1"}), ({"1", "0", "1", "1"}), ({"3", "0", "1", "1"}), ({"1", "0", "1", "1"}), ({"2", "0", "1", "1"}), ({"2", "1", "1", "1"}), ({"5", "1", "1", "1"}), ({"3", "1", "1", "1"}), ({"6", "1", "1", "1"}), ({"4", "1", "1", "1"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_384_GeoReg1, 384,
+            Sub(p)
+                ClearHidden(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(2).Text = "3"
+                p.Textbox1(3).Text = "2"
+                p.Textbox1(4).Text = "4"
+                p.Combobox1(5).Text = "0.05"
+                p.Combobox1(9).Text = "0.0001"
+                p.Combobox1(10).Text = "100"
+                p.Combobox1(12).Text = "5"
+                p.Combobox1(17).Text = "1"
+                p.Combobox1(18).Text = "0 1 2"
+                p.ControlDefs(11).Values(0) = 1
+            End Sub)
+        Assert.Contains("Pseudo R-squared" & StringTable.GetString(327389) & "0.38", report)
+    End Sub
+
+    ''' <summary>
     ''' Fractional polynomial regression (394) of C1 on C2 where C1 = 1.7 + 2.3 sqrt(C2) +
     ''' 0.45 C2 exactly: the best of the 44 models is that pair of powers, with R-squared 1.
     ''' </summary>
