@@ -79,6 +79,15 @@ Public Class ReportWindowTests
         Assert.Equal(60, window.textControl1.ZoomFactor)
     End Sub
 
+    ''' <summary>A zoom typed past Int32, 99999999999%, and Enter: the zoom stops at 400 (it threw).</summary>
+    <Fact>
+    Public Sub AZoomTypedTooLargeStopsAt400()
+        Dim window = ReportWindow()
+        window.FormatComboBox.Text = "99999999999%"
+        GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(window.FormatComboBox, {New KeyPressEventArgs(ChrW(13))})
+        Assert.Equal(400, window.textControl1.ZoomFactor)
+    End Sub
+
     <Fact>
     Public Sub EditCopyPutsTheSelectedReportOnTheClipboard()
         Dim window = ReportWindow()
