@@ -89,6 +89,29 @@ Public Class DesignTests
     End Sub
 
     ''' <summary>
+    ''' D-optimal design (105) of two runs for the line through the origin (x alone, no intercept,
+    ''' a model of one parameter) from x = 1 2 3: both runs at 3, X'X = 9 + 9 = 18.
+    ''' </summary>
+    <Fact>
+    Public Sub DOptimalRunsOfAModelOfOneParameter()
+        Dim rows()() As String = {({"1"}), ({"2"}), ({"3"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_105_DOEDO, 105,
+            Sub(p)
+                p.Combobox1(1).Text = "2"
+                p.Textbox1(2).Text = "1"
+                p.Checkbox1(10).CheckState = CheckState.Unchecked
+                p.Combobox1(3).Text = "1"
+                p.Combobox1(8).Text = "5"
+                p.Combobox1(13).Text = "0"
+                p.Combobox1(14).Text = "0"
+                p.Textbox1(7).Text = "3"
+                p.Textbox1(27).Text = "5"
+            End Sub)
+        Assert.Equal("3 3", Column(3, 2))
+        ReportRun.AssertShows(report, 18, 0.000001)
+    End Sub
+
+    ''' <summary>
     ''' Screening design (31) of five factors: eight runs, the cyclic shifts of Paley's row for 7
     ''' (+ at 0 and at the residues 1, 2, 4) and a run of lows: factor A + - - + - + + -, factor B
     ''' + + - - + - + -, written from column 1 as the factors' low and high values.
