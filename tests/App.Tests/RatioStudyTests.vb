@@ -37,6 +37,21 @@ Public Class RatioStudyTests
     End Sub
 
     ''' <summary>
+    ''' Level 1: ratios 1.0 1.0; level 2: 0.9 0.9. No level has a spread, so the weighted test of
+    ''' equal means has no weights: it shows no statistic (not NaN) and no verdict.
+    ''' </summary>
+    <Fact>
+    Public Sub LevelsWithoutSpread()
+        Dim report = Run({({"100", "100", "1"}), ({"100", "100", "1"}), ({"90", "100", "2"}), ({"90", "100", "2"})},
+            Sub(p)
+                p.Textbox1(12).Text = "3"
+                p.Checkbox1(70).CheckState = CheckState.Checked
+            End Sub)
+        Assert.DoesNotContain("NaN", report)
+        Assert.DoesNotContain(Reporting.StringTable.GetString(1299888), report)
+    End Sub
+
+    ''' <summary>
     ''' Runs the study from its menu item on the appraisal (column 1) and sale (column 2) variables,
     ''' as the panel starts (ratios as fractions, the ratio statistics table within 10 percent of the
     ''' median), setup setting the further fields, and returns its report.
