@@ -67,6 +67,28 @@ Public Class RegressionBuilderTests
     End Sub
 
     ''' <summary>
+    ''' Cross tabulation (164) of a 2 x 3 ordered table (1: 4 3 1, 2: 1 3 5; N 17) with the association
+    ''' measures: 47 concordant and 7 discordant pairs, so Stuart's tau-c with m = 2, the smaller
+    ''' dimension, is 2 * 2 * 40 / (17² * 1) = 0.553633 (m = 3 would give 0.415225).
+    ''' </summary>
+    <Fact>
+    Public Sub CrossTabulationTauCUsesTheSmallerDimension()
+        Dim rows As New List(Of String())
+        For Each cell In {({1, 1, 4}), ({1, 2, 3}), ({1, 3, 1}), ({2, 1, 1}), ({2, 2, 3}), ({2, 3, 5})}
+            For k As Integer = 1 To cell(2)
+                rows.Add({CStr(cell(0)), CStr(cell(1))})
+            Next
+        Next
+        Dim report = MultivariateTests.RunFromNavigator(rows.ToArray(), Function(n) n.P_164_CrossTab_1, 164,
+            Sub(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(6).Text = "2"
+                p.Checkbox1(41).CheckState = CheckState.Checked
+            End Sub)
+        ReportRun.AssertShows(report, 0.553633, 0.000001)
+    End Sub
+
+    ''' <summary>
     ''' Comparable sales (procedure 371): the subject (row 1, size 1500) against four sales (price
     ''' 100000 120000 95000 130000, size 1450 1600 1300 1750), size weighted 1 and adjusted 50 a
     ''' unit. Distances |size - 1500| / 193.649167 (the sales' standard deviation): 0.2582 0.5164
