@@ -168,4 +168,14 @@ Public Class ControlChartJobTests
         ReportRun.AssertShows(report, 0.212999, 0.000001)
     End Sub
 
+    <Fact>
+    Public Sub UChart355LeavesOutASampleOfNoUnits()
+        ' A ninth sample of 2 in 0 units is left out: u-bar stays 0.0875 (not 37 / 400), and so
+        ' do the limits.
+        Dim rows = Counts.Concat({({"2", "0"})}).ToArray()
+        Dim report = MultivariateTests.RunWithFields(rows, Function(n) n.P_355_UChart1, 355, "1", "2", "2", "1")
+        ReportRun.AssertShows(report, -0.037999, 0.000001)
+        ReportRun.AssertShows(report, 0.212999, 0.000001)
+    End Sub
+
 End Class
