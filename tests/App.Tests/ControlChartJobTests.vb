@@ -95,6 +95,15 @@ Public Class ControlChartJobTests
     End Sub
 
     <Fact>
+    Public Sub ControlChart327ListsASubgroupOutOnItsRangeAlone()
+        ' The fourth subgroup (8.7, 10, 11.3) keeps the mean of the rest but has range 2.6: pooled
+        ' s 0.538516, range upper limit (d2 + 3 d3) s 2.346, so it is listed by its range alone.
+        Dim rows()() As String = {({"10.0", "10.1", "9.9"}), ({"10.1", "10.0", "10.2"}), ({"9.9", "10.0", "10.1"}), ({"8.7", "10.0", "11.3"}), ({"10.2", "10.0", "10.1"}), ({"9.9", "10.1", "10.0"})}
+        Dim report = MultivariateTests.RunWithFields(rows, Function(n) n.P_327_MoveAveChart1, 327, "1", "1 2 3", "15", "1")
+        ReportRun.AssertShows(report, 2.6, 0.00001)
+    End Sub
+
+    <Fact>
     Public Sub ControlChart328ListsTheHighSubgroup()
         Dim report = RunSubgroups(Function(n) n.P_328_EWMAChart1, 328, "15", "1")
         ReportRun.AssertShows(report, 10.327778, 0.00001)
