@@ -76,6 +76,25 @@ Public Class ControlChartJobTests
     End Sub
 
     <Fact>
+    Public Sub ControlChart325PoolsAConstantSubgroup()
+        ' The second subgroup 10 10 10 (s 0) keeps its 2 degrees of freedom in the pooled s:
+        ' sqrt(0.66 / 12) 0.234521, not sqrt(0.66 / 10) 0.256905.
+        Dim rows = Subgroups.Select(Function(r, i) If(i = 1, {"10.0", "10.0", "10.0"}, r)).ToArray()
+        Dim report = MultivariateTests.RunWithFields(rows, Function(n) n.P_325_sChart1, 325, "1", "1 2 3")
+        ReportRun.AssertShows(report, 0.234521, 0.00001)
+    End Sub
+
+    <Fact>
+    Public Sub ControlChart326OnIndividualsDividesSigmaByC4()
+        ' C1 alone, sigma 1: s 0.568038 over c4(6) 0.951533 is 0.596971, so the limits are
+        ' 10.466667 -+ 3 sigma, 8.675754 and 12.257580.
+        Dim report = MultivariateTests.RunWithFields(Subgroups, Function(n) n.P_326_CUSUMChart1, 326, "1", "1", "15", "1")
+        ReportRun.AssertShows(report, 0.596971, 0.00001)
+        ReportRun.AssertShows(report, 8.675754, 0.00001)
+        ReportRun.AssertShows(report, 12.25758, 0.00001)
+    End Sub
+
+    <Fact>
     Public Sub ControlChart326ShowsPooledLimits()
         ' Sigma 1: the range chart. Grand mean -+3 and -+4 pooled s: 9.467545, 11.188010,
         ' 9.180801, 11.474754.
