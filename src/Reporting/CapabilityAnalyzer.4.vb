@@ -319,7 +319,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                         _chartParams.MaxCount = ColumnIndex
                     End If
 
-                    If ColumnIndex > Indexes(Columns) Then
+                    If Columns > 0 AndAlso ColumnIndex > Indexes(Columns) Then
                         Indexes(Columns) = ColumnIndex
                     End If
 
@@ -363,6 +363,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 
                         ' A subgroup of equal values keeps SD 0 and adds nothing to the SD sum. It
                         ' still counts in Count, so it pulls the average SD down.
+                        If Columns > 0 Then Periods(Columns) += ColumnIndex - 1
                         If XBars(TableColumns).SD > 0 Then
 
                             With XBars(TableColumns)
@@ -372,8 +373,9 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                             ' and Periods adds the degrees of freedom. Compliance(seg,1) is then
                             ' the pooled SD: n=3 with SD 2 and n=5 with SD 1 give sqrt((8 + 4) /
                             ' (2 + 4)) = 1.414.
-                            Amplitudes(Columns) += XBars(TableColumns).SD * XBars(TableColumns).SD * (ColumnIndex - 1)
-                            Periods(Columns) += ColumnIndex - 1
+                            If Columns > 0 Then
+                                Amplitudes(Columns) += XBars(TableColumns).SD * XBars(TableColumns).SD * (ColumnIndex - 1)
+                            End If
                             Call MathHelper.ClampValue(XBars(TableColumns).SD, Relaxation, Creep)
 
                             'sigma sum
@@ -552,7 +554,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                                 _chartParams.MaxCount = ColumnIndex
                             End If
 
-                            If ColumnIndex > Indexes(Columns) Then
+                            If Columns > 0 AndAlso ColumnIndex > Indexes(Columns) Then
                                 Indexes(Columns) = ColumnIndex
                             End If
 
@@ -596,13 +598,15 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 
                                 Next
 
+                                If Columns > 0 Then Periods(Columns) += ColumnIndex - 1
                                 If XBars(TableColumns).SD > 0 Then
 
                                     With XBars(TableColumns)
                                         .SD = Math.Sqrt(XBars(TableColumns).SD / (ColumnIndex - 1))
                                     End With
-                                    Amplitudes(Columns) += XBars(TableColumns).SD * XBars(TableColumns).SD * (ColumnIndex - 1)
-                                    Periods(Columns) += ColumnIndex - 1
+                                    If Columns > 0 Then
+                                        Amplitudes(Columns) += XBars(TableColumns).SD * XBars(TableColumns).SD * (ColumnIndex - 1)
+                                    End If
                                     Call MathHelper.ClampValue(XBars(TableColumns).SD, Relaxation, Creep)
 
                                     'sigma sum
@@ -672,7 +676,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
             If Phases(Columns) > 1.0 Then
                 Readings(Columns) = Angles(Columns) / Phases(Columns)
                 If ItemCount = 1 Then
-                    Compliance(Columns, 1) = Math.Sqrt(Amplitudes(Columns) / Periods(Columns))
+                    Compliance(Columns, 1) = If(Periods(Columns) > 0, Math.Sqrt(Amplitudes(Columns) / Periods(Columns)), 0.0)
                 End If
             Else
                 Readings(Columns) = 0.0
@@ -755,10 +759,10 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                     ' squared - n * mean squared) / (n - 1). Values 2, 4, 6 give (56 - 48) / 2 =
                     ' 4, so SD is 2. A negative result from rounding is raised to 0 before the
                     ' square root.
-                    If LeftValues(Columns) > 0.0 Then
+                    If LeftValues(Columns) > 1.0 Then
                         CenterValues(Columns) = CenterValues(Columns) / LeftValues(Columns)
                         Weighting(Columns, 1) = (RightValues(Columns) - CenterValues(Columns) * CenterValues(Columns) * LeftValues(Columns)) / (LeftValues(Columns) - 1.0)
-                        If Weighting(Columns, 1) < 0.0 Then
+                        If Not (Weighting(Columns, 1) >= 0.0) Then
                             Weighting(Columns, 1) = 0.0
                         End If
                         Weighting(Columns, 1) = Math.Sqrt(Weighting(Columns, 1))
@@ -833,9 +837,9 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
             ' 2.326, an Rbar of 4.652 gives a sigma of 2.
             Compliance(Columns, 2) = Covariance(Columns, 2) / Eccentricity
             Compliance(Columns, 3) = Weighting(Columns, 3) / Span
-            ' Column 1 takes Weighting(seg,1) with no constant applied, so any division by the C4
-            ' factor in the single-value branch is overwritten here.
-            Compliance(Columns, 1) = Weighting(Columns, 1)
+            ' Column 1 takes Weighting(seg,1) with no constant applied, except for single values,
+            ' whose sigma the single-value branch already divided by the C4 factor.
+            If _chartParams.MaxCount > 1 Then Compliance(Columns, 1) = Weighting(Columns, 1)
 
             For ColumnNumber = 1 To 3
                 _decimals(Columns, ColumnNumber) = Compliance(Columns, ColumnNumber)

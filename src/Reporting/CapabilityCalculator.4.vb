@@ -25,6 +25,7 @@ Partial Friend NotInheritable Class CapabilityCalculator
 			QcParams.cl4upper(Layer) = (QcParams.Mean(Layer) + (4 * QcParams.Sigma(Layer)))
 			'  Clear the capcount to start.
 			QcParams.capcount(Layer) = 0
+			Capacity = 0
 			For CurrentRow = 1 To QcParams.obscount
 				'Update user on status every 1000 observations.
 				If CurrentRow Mod 1000 = 0 Then
@@ -68,6 +69,8 @@ Partial Friend NotInheritable Class CapabilityCalculator
 								QcParams.capcount(Layer) = QcParams.capcount(Layer) + 1
 								If (QcParams.Sigma(Layer) > 0) Then
 									Shear = (Brightness - QcParams.Mean(Layer)) / QcParams.Sigma(Layer)
+								Else
+									Shear = 0
 								End If
 								' Shear is in sigma units and this gives roughly Int(Shear + 5.5).
 								' For example, Shear 0 gives 550 \ 100 = 5, and Shear -1.2 gives

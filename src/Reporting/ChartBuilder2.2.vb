@@ -439,6 +439,7 @@ Partial Friend NotInheritable Class ChartBuilder2
         If ChartParams.NumVars = 1 Then RowIndex = 1
         If ChartParams.InputType = 1 Then
             If RowIndex = 1 Then
+                Comment = ""
                 For Index1 = 1 To ChartParams.NumVars
                     Comment = Comment & FactorsExtra(Index1).VarName
                     If Index1 < ChartParams.NumVars Then Comment = Comment & StringTable.GetString(37148)
@@ -537,8 +538,10 @@ Partial Friend NotInheritable Class ChartBuilder2
                 Select Case ChartParams.CalcRows.Method
                     Case 0, 1, 2, 3
                     Case 4
+                        ChartParams.CalcRows.RowKeepMethod = 1
                         Label = StringTable.GetString(920577) & Records(221).stvalue(0) & StringTable.GetString(920592) & Records(222).stvalue(0)
                     Case 5
+                        ChartParams.CalcRows.RowKeepMethod = 1
                         Label = StringTable.GetString(920577) & Records(223).stvalue(0) & StringTable.GetString(920609) & Records(224).stvalue(0)
                 End Select
             Else
@@ -614,6 +617,7 @@ Partial Friend NotInheritable Class ChartBuilder2
         ChartType = 3
         Sequence = 2
         ComputeXbarStatistics()
+        If Len(ErrorMessage) > 0 Then GoTo EH_Label1
         ' UpdateXbarStats runs only on the second pass, between the statistics and the report
         ' pages.
         UpdateXbarStats()

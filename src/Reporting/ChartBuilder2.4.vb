@@ -325,9 +325,10 @@ Namespace Reporting
                                     StepCount = 1
                                 End If
                             Next
-                            ' A row whose values are all equal adds nothing to Targets, Outputs or
-                            ' Profile, but it still counts in Anchors, Probes and Count. Its zero
+                            ' A row whose values are all equal adds nothing to Targets or Profile,
+                            ' but it still counts in Outputs, Anchors, Probes and Count. Its zero
                             ' therefore lowers the average standard deviation.
+                            If SampleIndex > 0 Then Outputs(SampleIndex) += (ColumnIndex - 1)
                             If XBars(Column).SD > 0 Then
                                 XBars(Column).SD = Math.Sqrt(XBars(Column).SD / (ColumnIndex - 1))
                                 If SampleIndex > 0 Then
@@ -335,7 +336,6 @@ Namespace Reporting
                                     ' Example: rows with sums of squares 8 (n = 3) and 2 (n = 2)
                                     ' give a pooled SD of sqrt(10 / 3) ≈ 1.83.
                                     Targets(SampleIndex) += XBars(Column).SD * XBars(Column).SD * (ColumnIndex - 1)
-                                    Outputs(SampleIndex) += (ColumnIndex - 1)
                                 End If
                                 Call MathHelper.ClampValue(XBars(Column).SD, Bearing, Twist)
                                 If SampleIndex > 0 Then
@@ -525,11 +525,11 @@ Namespace Reporting
                                             StepCount = 1
                                         End If
                                     Next
+                                    If SampleIndex > 0 Then Outputs(SampleIndex) += (ColumnIndex - 1)
                                     If XBars(Column).SD > 0 Then
                                         XBars(Column).SD = Math.Sqrt(XBars(Column).SD / (ColumnIndex - 1))
                                         If SampleIndex > 0 Then
                                             Targets(SampleIndex) += XBars(Column).SD * XBars(Column).SD * (ColumnIndex - 1)
-                                            Outputs(SampleIndex) += (ColumnIndex - 1)
                                         End If
                                         Call MathHelper.ClampValue(XBars(Column).SD, Bearing, Twist)
                                         If SampleIndex > 0 Then
@@ -619,7 +619,7 @@ Namespace Reporting
                 If Probes(SampleIndex) > 1.0# Then
                     Harmonics(SampleIndex) = Anchors(SampleIndex) / Probes(SampleIndex)
                     If Sequence = 1 Then
-                        Surface(SampleIndex, 1) = Math.Sqrt(Targets(SampleIndex) / Outputs(SampleIndex))
+                        Surface(SampleIndex, 1) = If(Outputs(SampleIndex) > 0, Math.Sqrt(Targets(SampleIndex) / Outputs(SampleIndex)), 0.0#)
                     End If
                 Else
                     Harmonics(SampleIndex) = 0.0#
@@ -704,7 +704,7 @@ Namespace Reporting
                         ' is 2.
                         If ValuesA(SampleIndex) > 0.0# Then
                             ValuesC(SampleIndex) = ValuesC(SampleIndex) / ValuesA(SampleIndex)
-                            Tensor(SampleIndex, 1) = (ValuesB(SampleIndex) - ValuesC(SampleIndex) * ValuesC(SampleIndex) * ValuesA(SampleIndex)) / (ValuesA(SampleIndex) - 1.0#)
+                            If ValuesA(SampleIndex) > 1.0# Then Tensor(SampleIndex, 1) = (ValuesB(SampleIndex) - ValuesC(SampleIndex) * ValuesC(SampleIndex) * ValuesA(SampleIndex)) / (ValuesA(SampleIndex) - 1.0#) Else Tensor(SampleIndex, 1) = 0.0#
                             If Tensor(SampleIndex, 1) < 0.0# Then Tensor(SampleIndex, 1) = 0.0#
                             Tensor(SampleIndex, 1) = Math.Sqrt(Tensor(SampleIndex, 1))
                             Thickness = NormalDistribution.GetC4(ValuesA(SampleIndex))
@@ -779,7 +779,7 @@ Namespace Reporting
                 ' Sigma is derived back from the centre lines. Example: R-bar 4.65 / d2 2.326 ≈ 2.
                 Surface(SampleIndex, 2) = Jacobian(SampleIndex, 2) / Density
                 Surface(SampleIndex, 3) = Tensor(SampleIndex, 3) / Load
-                Surface(SampleIndex, 1) = Tensor(SampleIndex, 1)
+                If ChartParams.MaxCount > 1 Then Surface(SampleIndex, 1) = Tensor(SampleIndex, 1)
 
                 For Index1 = 1 To 3
                     Plane(SampleIndex, Index1) = Surface(SampleIndex, Index1)

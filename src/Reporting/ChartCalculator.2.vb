@@ -459,10 +459,11 @@ Namespace Reporting
                 ' contiguous run shows only the first and last names joined by text 1743; for
                 ' example, columns 4 to 6 show the names of 4 and 6.
                 If NodeCount = 1 Then '    Make variable list
+                    RunTag = ""
                     For RowCount = 1 To Parameters.NumVars
                         ' If a size-1 subgroup switched the input type, RunTag may already hold
-                        ' the response name from the earlier read, and this list is appended after
-                        ' it.
+                        ' the response name from the earlier read, so it is cleared before this
+                        ' list is built.
                         RunTag = RunTag + CombinedFactors(RowCount).VarName
                         If RowCount < Parameters.NumVars Then RunTag = RunTag & StringTable.GetString(37148)
                     Next
@@ -540,8 +541,10 @@ Namespace Reporting
                     Select Case Parameters.CalcRows.Method
                         Case 0, 1, 2, 3
                         Case 4
+                            Parameters.CalcRows.RowKeepMethod = 1
                             OutputFormat = StringTable.GetString(920577) & ResultItems(221).Values(0) & StringTable.GetString(920592) & ResultItems(222).Values(0)
                         Case 5
+                            Parameters.CalcRows.RowKeepMethod = 1
                             OutputFormat = StringTable.GetString(920577) & ResultItems(223).Values(0) & StringTable.GetString(920609) & ResultItems(224).Values(0)
                     End Select
                 Else 'Else Do not REQUEST INDIVIDUAL DATA
@@ -623,6 +626,7 @@ Namespace Reporting
             AxialCount = 3
             CombinationCount = 2
             ComputeChart()
+            If Len(ErrorMessage) > 0 Then GoTo ExitProc
             ComputeXbarValues()
             BuildPlots()
             Panel.WriteProcSettingsReport(1, SectionElement)

@@ -267,7 +267,7 @@ Namespace Reporting
                             Parameters.mincount(LayoutRows) = ElementCount
                         End If
                         If ElementCount > Parameters.MaxCount Then Parameters.MaxCount = ElementCount
-                        If ElementCount > PlotIndices(LayoutRows) Then PlotIndices(LayoutRows) = ElementCount
+                        If LayoutRows > 0 AndAlso ElementCount > PlotIndices(LayoutRows) Then PlotIndices(LayoutRows) = ElementCount
                         If LayoutRows > 0 Then TypeIndices(LayoutRows) += 1
 
                         ' Subgroups with two or more values feed the SD sums. A single value goes
@@ -293,10 +293,10 @@ Namespace Reporting
                             Next
 
                             ' Pooled SD
+                            If LayoutRows > 0 Then PlotWeights(LayoutRows) += ElementCount - 1
                             If Bars(CurrentIndex).SD > 0.0# Then
                                 Bars(CurrentIndex).SD = Sqrt(Bars(CurrentIndex).SD / (ElementCount - 1))
-                                PlotZValues(LayoutRows) += Bars(CurrentIndex).SD * Bars(CurrentIndex).SD * (ElementCount - 1)
-                                PlotWeights(LayoutRows) += ElementCount - 1
+                                If LayoutRows > 0 Then PlotZValues(LayoutRows) += Bars(CurrentIndex).SD * Bars(CurrentIndex).SD * (ElementCount - 1)
                                 MathHelper.ClampValue(Bars(CurrentIndex).SD, WarpingConstant, TorsionalConstant)
                                 If LayoutRows > 0 Then SectionWidths(LayoutRows) += Bars(CurrentIndex).SD
                             End If
@@ -433,7 +433,7 @@ Namespace Reporting
                                     Parameters.mincount(LayoutRows) = ElementCount
                                 End If
                                 If ElementCount > Parameters.MaxCount Then Parameters.MaxCount = ElementCount
-                                If ElementCount > PlotIndices(LayoutRows) Then PlotIndices(LayoutRows) = ElementCount
+                                If LayoutRows > 0 AndAlso ElementCount > PlotIndices(LayoutRows) Then PlotIndices(LayoutRows) = ElementCount
                                 If LayoutRows > 0 Then TypeIndices(LayoutRows) += 1
 
                                 If ElementCount > 1 Then
@@ -456,10 +456,10 @@ Namespace Reporting
                                     Next
 
                                     ' Pooled SD
+                                    If LayoutRows > 0 Then PlotWeights(LayoutRows) += ElementCount - 1
                                     If Bars(CurrentIndex).SD > 0.0# Then
                                         Bars(CurrentIndex).SD = Sqrt(Bars(CurrentIndex).SD / (ElementCount - 1))
-                                        PlotZValues(LayoutRows) += Bars(CurrentIndex).SD * Bars(CurrentIndex).SD * (ElementCount - 1)
-                                        PlotWeights(LayoutRows) += ElementCount - 1
+                                        If LayoutRows > 0 Then PlotZValues(LayoutRows) += Bars(CurrentIndex).SD * Bars(CurrentIndex).SD * (ElementCount - 1)
                                         MathHelper.ClampValue(Bars(CurrentIndex).SD, WarpingConstant, TorsionalConstant)
                                         If LayoutRows > 0 Then SectionWidths(LayoutRows) += Bars(CurrentIndex).SD
                                     End If
@@ -538,7 +538,7 @@ Namespace Reporting
                 If PlotYValues(LayoutRows) > 1.0# Then
                     LoadHistory(LayoutRows) = PlotXValues(LayoutRows) / PlotYValues(LayoutRows)
                     If CombinationCount = 1 Then
-                        GridWeights(LayoutRows, 1) = Sqrt(PlotZValues(LayoutRows) / PlotWeights(LayoutRows))
+                        GridWeights(LayoutRows, 1) = If(PlotWeights(LayoutRows) > 0, Sqrt(PlotZValues(LayoutRows) / PlotWeights(LayoutRows)), 0.0#)
                     End If
                 Else
                     LoadHistory(LayoutRows) = 0.0#
@@ -614,7 +614,7 @@ Namespace Reporting
                         Transform(LayoutRows, 1) = Spacing
                         ShearDistribution(LayoutRows, 3) = 0.0#
                         ShearDistribution(LayoutRows, 2) = 0.0#
-                        If ForceValues(LayoutRows) > 0.0# Then
+                        If ForceValues(LayoutRows) > 1.0# Then
                             ' DisplacementValues is overwritten here with the mean of the single
                             ' values.
                             DisplacementValues(LayoutRows) = DisplacementValues(LayoutRows) / ForceValues(LayoutRows)
@@ -622,7 +622,7 @@ Namespace Reporting
                             ' against rounding, then the root is divided by c4(n). For 5, 8, 6 the
                             ' value is (125 - 120.333)/2 = 2.333, giving a root of 1.528.
                             ShearDistribution(LayoutRows, 1) = (MomentValues(LayoutRows) - DisplacementValues(LayoutRows) * DisplacementValues(LayoutRows) * ForceValues(LayoutRows)) / (ForceValues(LayoutRows) - 1.0#)
-                            If ShearDistribution(LayoutRows, 1) < 0.0# Then ShearDistribution(LayoutRows, 1) = 0.0#
+                            If Not (ShearDistribution(LayoutRows, 1) >= 0.0#) Then ShearDistribution(LayoutRows, 1) = 0.0#
                             ShearDistribution(LayoutRows, 1) = Sqrt(ShearDistribution(LayoutRows, 1))
                             FlangeThickness = NormalDistribution.GetC4(ForceValues(LayoutRows))
                             GridWeights(LayoutRows, 1) = ShearDistribution(LayoutRows, 1) / FlangeThickness
@@ -696,7 +696,7 @@ Namespace Reporting
                 ' 1.128 and sigma is about 2.216.
                 GridWeights(LayoutRows, 2) = Transform(LayoutRows, 2) / SampleFactor
                 GridWeights(LayoutRows, 3) = ShearDistribution(LayoutRows, 3) / PreviousSumB
-                GridWeights(LayoutRows, 1) = ShearDistribution(LayoutRows, 1)
+                If Parameters.MaxCount > 1 Then GridWeights(LayoutRows, 1) = ShearDistribution(LayoutRows, 1)
 
                 For RowCount = 1 To 3
                     SigmaFactorTable(LayoutRows, RowCount) = GridWeights(LayoutRows, RowCount)

@@ -255,15 +255,15 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                                 _groupIndex = 1
                             End If
                         Next
-                        ' Only subgroups with spread reach here, so _plotWeights can fall below
-                        ' _plotYs when some subgroups are constant. The pooled SD at 480 then
-                        ' leaves those subgroups out, while _plotPoints still counts them.
+                        ' Only subgroups with spread reach the block below, but every subgroup adds
+                        ' its degrees of freedom to _plotWeights, so the pooled SD at 480 counts
+                        ' constant subgroups too.
+                        _plotWeights(Row) += _columnCount - 1
                         If Subgroups(SubgroupIndex).SD > 0.0 Then
                             ' Sample SD with an n - 1 divisor. Example: 2, 4, 6 give mean 4,
                             ' squared deviations summing to 8, SD = sqrt(8 / 2) = 2.
                             Subgroups(SubgroupIndex).SD = Math.Sqrt(Subgroups(SubgroupIndex).SD / (_columnCount - 1))
                             _plotZs(Row) += Subgroups(SubgroupIndex).SD * Subgroups(SubgroupIndex).SD * (_columnCount - 1)
-                            _plotWeights(Row) += _columnCount - 1
                             Call MathHelper.ClampValue(Subgroups(SubgroupIndex).SD, _skewAngle, _rotationAngle)
                             If Row > 0 Then
                                 _tickValues(Row) += Subgroups(SubgroupIndex).SD
@@ -443,10 +443,10 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                                         _groupIndex = 1
                                     End If
                                 Next
+                                _plotWeights(Row) += _columnCount - 1
                                 If Subgroups(SubgroupIndex).SD > 0.0 Then
                                     Subgroups(SubgroupIndex).SD = Math.Sqrt(Subgroups(SubgroupIndex).SD / (_columnCount - 1))
                                     _plotZs(Row) += Subgroups(SubgroupIndex).SD * Subgroups(SubgroupIndex).SD * (_columnCount - 1)
-                                    _plotWeights(Row) += _columnCount - 1
                                     Call MathHelper.ClampValue(Subgroups(SubgroupIndex).SD, _skewAngle, _rotationAngle)
                                     If Row > 0 Then
                                         _tickValues(Row) += Subgroups(SubgroupIndex).SD
@@ -517,7 +517,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
             If _plotYs(Row) > 1.0 Then
                 _plotPoints(Row) = _plotXs(Row) / _plotYs(Row)
                 If _decimalPlaces = 1 Then
-                    _sectionGridB(Row, 1) = Math.Sqrt(_plotZs(Row) / _plotWeights(Row))
+                    _sectionGridB(Row, 1) = If(_plotWeights(Row) > 0, Math.Sqrt(_plotZs(Row) / _plotWeights(Row)), 0.0)
                 End If
             Else
                 _plotPoints(Row) = 0.0
@@ -594,13 +594,13 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                     _matrixB(Row, 1) = _pageMargin
                     _offsetGrid(Row, 3) = 0.0
                     _offsetGrid(Row, 2) = 0.0
-                    If _rawData(Row) > 0.0 Then
+                    If _rawData(Row) > 1.0 Then
                         _residuals(Row) = _residuals(Row) / _rawData(Row)
                         ' One-pass variance: sum of squares minus n times the mean squared, over n
                         ' - 1. Example: 2, 4, 6 give 56 - 3 * 16 = 8, then 8 / 2 = 4, SD 2.
                         ' Rounding can push the result slightly below zero, hence the clip.
                         _offsetGrid(Row, 1) = (_smoothedData(Row) - _residuals(Row) * _residuals(Row) * _rawData(Row)) / (_rawData(Row) - 1.0)
-                        If _offsetGrid(Row, 1) < 0.0 Then _offsetGrid(Row, 1) = 0.0
+                        If Not (_offsetGrid(Row, 1) >= 0.0) Then _offsetGrid(Row, 1) = 0.0
                         _offsetGrid(Row, 1) = Math.Sqrt(_offsetGrid(Row, 1))
                         _sigmaLow = NormalDistribution.SdBiasFactor(_rawData(Row))
                         _sectionGridB(Row, 1) = _offsetGrid(Row, 1) / _sigmaLow
@@ -675,7 +675,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
             ' the SD bias factor. Example: Rbar 4 with a factor of 2 gives sigma 2.
             _sectionGridB(Row, 2) = _matrixB(Row, 2) / PrevRangeValue
             _sectionGridB(Row, 3) = _offsetGrid(Row, 3) / LastCenter
-            _sectionGridB(Row, 1) = _offsetGrid(Row, 1)
+            If Parameters.MaxCount > 1 Then _sectionGridB(Row, 1) = _offsetGrid(Row, 1)
             For _seriesCount = 1 To 3
                 ScaleMatrix(Row, _seriesCount) = _sectionGridB(Row, _seriesCount)
                 MeanMatrix(Row, _seriesCount) = _offsetGrid(Row, _seriesCount)

@@ -119,6 +119,7 @@ Namespace Reporting
             ' reads the response from slot 208.
             If _edgeCount = 1 Then
                 Parameters.InputType = 1
+                _statusMessage = ""
             End If
             '=================================
             'Get Calc row method and stage info
@@ -671,6 +672,7 @@ Namespace Reporting
             Stage = 3
             _iterationCount = 2
             BuildChart()
+            If Len(_errorMessage) > 0 Then GoTo Continue4
             GenerateReport()
             ' The settings report is written once, after both passes.
             _panel.WriteProcSettingsReport(1, Document)

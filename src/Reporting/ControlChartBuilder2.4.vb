@@ -284,11 +284,11 @@ Partial Friend NotInheritable Class ControlChartBuilder2
                                 ElementCount = 1
                             End If
                         Next
+                        If Phase > 0 Then Buffer4(Phase) = Buffer4(Phase) + (ColumnCount - 1)
                         If XbarTypes(TrialCount).SD > 0 Then
                             XbarTypes(TrialCount).SD = Sqrt(XbarTypes(TrialCount).SD / (ColumnCount - 1))
                             If Phase > 0 Then
                                 Buffer3(Phase) = Buffer3(Phase) + XbarTypes(TrialCount).SD * XbarTypes(TrialCount).SD * (ColumnCount - 1)
-                                Buffer4(Phase) = Buffer4(Phase) + (ColumnCount - 1)
                             End If
                             MathHelper.ClampValue(XbarTypes(TrialCount).SD, Damping, Baseline)
                             If Phase > 0 Then Spacings(Phase) = Spacings(Phase) + XbarTypes(TrialCount).SD
@@ -451,11 +451,11 @@ Partial Friend NotInheritable Class ControlChartBuilder2
                                         ElementCount = 1
                                     End If
                                 Next
+                                If Phase > 0 Then Buffer4(Phase) = Buffer4(Phase) + (ColumnCount - 1)
                                 If XbarTypes(TrialCount).SD > 0 Then
                                     XbarTypes(TrialCount).SD = Sqrt(XbarTypes(TrialCount).SD / (ColumnCount - 1))
                                     If Phase > 0 Then
                                         Buffer3(Phase) = Buffer3(Phase) + XbarTypes(TrialCount).SD * XbarTypes(TrialCount).SD * (ColumnCount - 1)
-                                        Buffer4(Phase) = Buffer4(Phase) + (ColumnCount - 1)
                                     End If
                                     MathHelper.ClampValue(XbarTypes(TrialCount).SD, Damping, Baseline)
                                     If Phase > 0 Then Spacings(Phase) = Spacings(Phase) + XbarTypes(TrialCount).SD
@@ -615,7 +615,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
                     ' / (n - 1). For example, 2, 4, 6 give (56 - 48) / 2 = 4, so s = 2. A negative
                     ' result from rounding is clamped to 0 before the square root. GridH then
                     ' corrects s by c4(n).
-                    If ScatterX(Phase) > 0 Then
+                    If ScatterX(Phase) > 1 Then
                         ScatterZ(Phase) = ScatterZ(Phase) / ScatterX(Phase)
                         GridE(Phase, 1) = (ScatterY(Phase) - ScatterZ(Phase) * ScatterZ(Phase) * ScatterX(Phase)) / (ScatterX(Phase) - 1)
                         If GridE(Phase, 1) < 0 Then GridE(Phase, 1) = 0
@@ -704,7 +704,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
             ' already holds a sigma.
             GridH(Phase, 2) = _correlationMatrix(Phase, 2) / Beta
             GridH(Phase, 3) = GridE(Phase, 3) / Area
-            GridH(Phase, 1) = GridE(Phase, 1)
+            If _chartParams.MaxCount > 1 Then GridH(Phase, 1) = GridE(Phase, 1)
             For PageNumber = 1 To 3
                 GridG(Phase, PageNumber) = GridH(Phase, PageNumber)
                 GridD(Phase, PageNumber) = GridE(Phase, PageNumber)

@@ -255,15 +255,15 @@ If ChartParameters.InputType = 0 Then
 						_groupIndex = 1
 					End If
 				Next _pageWidth
+				_plotWeights(ChartIndex) += _columnCount - 1
 				If ChartStatistics(PointIndex).SD > 0.0 Then
 					' Sample standard deviation with n - 1. For example, values 2, 4 and 6 have
 					' mean 4 and squared deviations summing to 8, so the SD is sqrt(8 / 2) = 2.
 					ChartStatistics(PointIndex).SD = Math.Sqrt(ChartStatistics(PointIndex).SD / (_columnCount - 1))
 					' These two sums add SD² × (n - 1) and n - 1 per subgroup, giving a pooled SD
 					' later. For example, SD 2 with n = 3 and SD 1 with n = 2 give sqrt((8 + 1) /
-					' 3), about 1.73. A subgroup whose values are all equal adds nothing here.
+					' 3), about 1.73. A subgroup whose values are all equal adds only its n - 1.
 					_plotZValues(ChartIndex) += ChartStatistics(PointIndex).SD * ChartStatistics(PointIndex).SD * (_columnCount - 1)
-					_plotWeights(ChartIndex) += _columnCount - 1
 					MathHelper.ClampValue(ChartStatistics(PointIndex).SD, _sectionOffset, _sectionHeight)
 					If ChartIndex > 0 Then
 						_rulerMarks(ChartIndex) += ChartStatistics(PointIndex).SD
@@ -411,10 +411,10 @@ Else
 								_groupIndex = 1
 							End If
 						Next _pageWidth
+						_plotWeights(ChartIndex) += _columnCount - 1
 						If ChartStatistics(PointIndex).SD > 0.0 Then
 							ChartStatistics(PointIndex).SD = Math.Sqrt(ChartStatistics(PointIndex).SD / (_columnCount - 1))
 							_plotZValues(ChartIndex) += ChartStatistics(PointIndex).SD * ChartStatistics(PointIndex).SD * (_columnCount - 1)
-							_plotWeights(ChartIndex) += _columnCount - 1
 							MathHelper.ClampValue(ChartStatistics(PointIndex).SD, _sectionOffset, _sectionHeight)
 							If ChartIndex > 0 Then
 								_rulerMarks(ChartIndex) += ChartStatistics(PointIndex).SD
@@ -476,7 +476,7 @@ For ChartIndex = 1 To RowCount
 	' Pooled variance and SD need more than one degree of freedom in the segment.
 	If _plotYValues(ChartIndex) > 1.0 Then
 		_plotBaseline(ChartIndex) = _plotXValues(ChartIndex) / _plotYValues(ChartIndex)
-		If _bandIndex = 1 Then _plotMatrix(ChartIndex, 1) = Math.Sqrt(_plotZValues(ChartIndex) / _plotWeights(ChartIndex))
+		If _bandIndex = 1 Then _plotMatrix(ChartIndex, 1) = If(_plotWeights(ChartIndex) > 0, Math.Sqrt(_plotZValues(ChartIndex) / _plotWeights(ChartIndex)), 0.0)
 	Else
 		_plotBaseline(ChartIndex) = 0.0
 		_plotMatrix(ChartIndex, 1) = 0.0
@@ -534,13 +534,13 @@ For ChartIndex = 1 To RowCount
 			_covarianceMatrix(ChartIndex, 1) = _scaleOffset
 			_sectionGrid(ChartIndex, 3) = 0.0
 			_sectionGrid(ChartIndex, 2) = 0.0
-			If _histogramBins(ChartIndex) > 0.0 Then
+			If _histogramBins(ChartIndex) > 1.0 Then
 				_rankedValues(ChartIndex) = _rankedValues(ChartIndex) / _histogramBins(ChartIndex)
 				' Variance of single values is (Σx² - n·mean²) / (n - 1). For example, 2, 4 and 6
 				' give (56 - 48) / 2 = 4, so the SD is 2. A small negative result from rounding is
 				' clamped to zero before the square root.
 				_sectionGrid(ChartIndex, 1) = (_cumulativeValues(ChartIndex) - _rankedValues(ChartIndex) * _rankedValues(ChartIndex) * _histogramBins(ChartIndex)) / (_histogramBins(ChartIndex) - 1)
-				If _sectionGrid(ChartIndex, 1) < 0.0 Then _sectionGrid(ChartIndex, 1) = 0.0
+				If Not (_sectionGrid(ChartIndex, 1) >= 0.0) Then _sectionGrid(ChartIndex, 1) = 0.0
 				_sectionGrid(ChartIndex, 1) = Math.Sqrt(_sectionGrid(ChartIndex, 1))
 				_meanValue = NormalDistribution.C4Constant(_histogramBins(ChartIndex))
 				_plotMatrix(ChartIndex, 1) = _sectionGrid(ChartIndex, 1) / _meanValue
@@ -612,7 +612,7 @@ For ChartIndex = 1 To RowCount
 	' mean SD over c4. For example, a mean range of 4.652 with d2 = 2.326 gives 2.0.
 	_plotMatrix(ChartIndex, 2) = _covarianceMatrix(ChartIndex, 2) / RangeSpreadBase
 	_plotMatrix(ChartIndex, 3) = _sectionGrid(ChartIndex, 3) / CenterBase
-	_plotMatrix(ChartIndex, 1) = _sectionGrid(ChartIndex, 1)
+	If ChartParameters.MaxCount > 1 Then _plotMatrix(ChartIndex, 1) = _sectionGrid(ChartIndex, 1)
 	For _pageWidth = 1 To 3
 		SigmaFactorTable(ChartIndex, _pageWidth) = _plotMatrix(ChartIndex, _pageWidth)
 		AlternateMeanTable(ChartIndex, _pageWidth) = _sectionGrid(ChartIndex, _pageWidth)

@@ -76,6 +76,25 @@ Public Class ControlChartJobTests
     End Sub
 
     <Fact>
+    Public Sub ControlChart325PoolsAConstantSubgroup()
+        ' The second subgroup 10 10 10 (s 0) keeps its 2 degrees of freedom in the pooled s:
+        ' sqrt(0.66 / 12) 0.234521, not sqrt(0.66 / 10) 0.256905.
+        Dim rows = Subgroups.Select(Function(r, i) If(i = 1, {"10.0", "10.0", "10.0"}, r)).ToArray()
+        Dim report = MultivariateTests.RunWithFields(rows, Function(n) n.P_325_sChart1, 325, "1", "1 2 3")
+        ReportRun.AssertShows(report, 0.234521, 0.00001)
+    End Sub
+
+    <Fact>
+    Public Sub ControlChart326OnIndividualsDividesSigmaByC4()
+        ' C1 alone, sigma 1: s 0.568038 over c4(6) 0.951533 is 0.596971, so the limits are
+        ' 10.466667 -+ 3 sigma, 8.675754 and 12.257580.
+        Dim report = MultivariateTests.RunWithFields(Subgroups, Function(n) n.P_326_CUSUMChart1, 326, "1", "1", "15", "1")
+        ReportRun.AssertShows(report, 0.596971, 0.00001)
+        ReportRun.AssertShows(report, 8.675754, 0.00001)
+        ReportRun.AssertShows(report, 12.25758, 0.00001)
+    End Sub
+
+    <Fact>
     Public Sub ControlChart326ShowsPooledLimits()
         ' Sigma 1: the range chart. Grand mean -+3 and -+4 pooled s: 9.467545, 11.188010,
         ' 9.180801, 11.474754.
@@ -92,6 +111,15 @@ Public Class ControlChartJobTests
         ReportRun.AssertShows(report, 10.327778, 0.00001)
         ReportRun.AssertShows(report, 0.286744, 0.00001)
         ReportRun.AssertShows(report, 11.533333, 0.00001)
+    End Sub
+
+    <Fact>
+    Public Sub ControlChart327ListsASubgroupOutOnItsRangeAlone()
+        ' The fourth subgroup (8.7, 10, 11.3) keeps the mean of the rest but has range 2.6: pooled
+        ' s 0.538516, range upper limit (d2 + 3 d3) s 2.346, so it is listed by its range alone.
+        Dim rows()() As String = {({"10.0", "10.1", "9.9"}), ({"10.1", "10.0", "10.2"}), ({"9.9", "10.0", "10.1"}), ({"8.7", "10.0", "11.3"}), ({"10.2", "10.0", "10.1"}), ({"9.9", "10.1", "10.0"})}
+        Dim report = MultivariateTests.RunWithFields(rows, Function(n) n.P_327_MoveAveChart1, 327, "1", "1 2 3", "15", "1")
+        ReportRun.AssertShows(report, 2.6, 0.00001)
     End Sub
 
     <Fact>
@@ -164,6 +192,16 @@ Public Class ControlChartJobTests
         ' u-bar 0.0875 -+ 3 sqrt(u-bar / 50).
         Dim report = RunCounts(Function(n) n.P_355_UChart1, 355)
         ReportRun.AssertShows(report, 0.32, 0.00001)
+        ReportRun.AssertShows(report, -0.037999, 0.000001)
+        ReportRun.AssertShows(report, 0.212999, 0.000001)
+    End Sub
+
+    <Fact>
+    Public Sub UChart355LeavesOutASampleOfNoUnits()
+        ' A ninth sample of 2 in 0 units is left out: u-bar stays 0.0875 (not 37 / 400), and so
+        ' do the limits.
+        Dim rows = Counts.Concat({({"2", "0"})}).ToArray()
+        Dim report = MultivariateTests.RunWithFields(rows, Function(n) n.P_355_UChart1, 355, "1", "2", "2", "1")
         ReportRun.AssertShows(report, -0.037999, 0.000001)
         ReportRun.AssertShows(report, 0.212999, 0.000001)
     End Sub
