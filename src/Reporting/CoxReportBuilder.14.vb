@@ -233,7 +233,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
         ReportPrinter.SetRulerSixTabStops(_rulers(8), 7, 0.5, 2.25, 3.5, 4.75, 6.0, 6.25, _
         6.75, 0, 1, 1, _
         1, 1, 1, 1)
-        ReportPrinter.SetRulerSixTabStops(_rulers(9), 8, 0.5, 1.75, 2.75, 3.75, 4.75, 5.75, _
+        ReportPrinter.SetRulerSixTabStops(_rulers(9), 7, 0.5, 1.75, 2.75, 3.75, 4.75, 5.75, _
         6.75, 0, 1, 1, _
         1, 1, 1, 1)
         ' This ruler turns its last two flags off, unlike the other seven-stop ruler set above it.
