@@ -110,7 +110,7 @@ Namespace Reporting
                         If _plotHeight > _tiesCount Then
                             _tiesCount += 50 : ReDim Preserve _poissonDetails(_tiesCount)
                         End If
-                        _poissonDetails(_plotHeight).Action = 1 : _poissonDetails(_plotHeight).Varin = _columnCount : _poissonDetails(_plotHeight).LogLike = _logLikelihood : _poissonDetails(_plotHeight).MX = _secondaryCoxModel.NumActiveXs : _poissonDetails(_plotHeight).NumTerms = _randomSeed : _rowCount2 = _columnCount : _analysis.TermIn(_columnCount) = 1 : _secondaryCoxModel = CType(_referenceCoxModel.Clone, Cox.CoxModelType)
+                        _poissonDetails(_plotHeight).Action = 1 : _poissonDetails(_plotHeight).Varin = _columnCount : _poissonDetails(_plotHeight).LogLike = _logLikelihood : _poissonDetails(_plotHeight).MX = _referenceCoxModel.NumActiveXs : _poissonDetails(_plotHeight).NumTerms = _randomSeed : _rowCount2 = _columnCount : _analysis.TermIn(_columnCount) = 1 : _secondaryCoxModel = CType(_referenceCoxModel.Clone, Cox.CoxModelType)
                         ' Method 2 also tries swaps once more than one X is active.
                         If _secondaryCoxModel.NumActiveXs > 1 And _analysis.SelectionMethod = 2 Then
                             ' Each accepted swap strictly raises _logLikelihood. No term set can
