@@ -28,7 +28,7 @@ Namespace Reporting
             REM * Read the rows *
             For _lineWidth = 1 To _lineStyle.RowCount
 
-                If _pointSize Mod 50 = 0 Then
+                If _lineWidth Mod 50 = 0 Then
                     ProgressReporter.DoEvents2()
                 End If
 
@@ -393,6 +393,7 @@ Namespace Reporting
                 _initialRow = _cellItems(_pixelWidth).GroupIndex
                 For _printWidth = 1 To _lineStyle.ResponseCount
                     For _dpi = _printWidth To _lineStyle.ResponseCount
+                        If _cellItems(_pixelWidth).Values(_printWidth) <> -1.7E+308 And _cellItems(_pixelWidth).Values(_dpi) <> -1.7E+308 Then
                         With _rulerItems(_initialRow)
                             If _cellItems(_pixelWidth).Group = 0 Then
                                 .CorrX(_printWidth, _dpi).N = .CorrX(_printWidth, _dpi).N + _cellItems(_pixelWidth).Frequency
@@ -404,6 +405,7 @@ Namespace Reporting
                                 .CorrY(_printWidth, _dpi).MeanY = .CorrY(_printWidth, _dpi).MeanY + _cellItems(_pixelWidth).Frequency * _cellItems(_pixelWidth).Values(_dpi)
                             End If
                         End With
+                        End If
                     Next
                 Next
             Next
@@ -434,7 +436,8 @@ Namespace Reporting
                 _initialRow = _cellItems(_pixelWidth).GroupIndex
                 For _printWidth = 1 To _lineStyle.ResponseCount
                     For _dpi = _printWidth To _lineStyle.ResponseCount
-                        If _cellItems(_pixelWidth).Group = 0 Then
+                        If _cellItems(_pixelWidth).Values(_printWidth) = -1.7E+308 Or _cellItems(_pixelWidth).Values(_dpi) = -1.7E+308 Then
+                        ElseIf _cellItems(_pixelWidth).Group = 0 Then
                             With _rulerItems(_initialRow).CorrX(_printWidth, _dpi)
                                 _topMargin = _cellItems(_pixelWidth).Values(_printWidth) - .MeanX
                                 _lineSpacing = _cellItems(_pixelWidth).Values(_dpi) - .MeanY
