@@ -32,6 +32,13 @@ Partial Friend NotInheritable Class CurveFitter
             ' were read, and each period becomes one cosine pair below.
             .NumWaves = StringSplitter.ParseValues(0, CStr(NewLateBinding.LateGet(Nothing, GetType(Strings), StringTable.GetString(488537), New Object() {TableRows(41).ParagraphValues(0)}, Nothing, Nothing, Nothing)), FitSettings.T.Wave, -1.7E+308, 1.7E+308)
         End With
+        PrintMode = TableRows(53).ParagraphValues(0)
+        ' A panel value of 1 selects mode 0. Any other value selects mode 2.
+        If PrintMode = 1 Then
+            PrintMode = 0
+        Else
+            PrintMode = 2
+        End If
         Me.NumberFormat = ValueFormatter.GetFormatString(TableRows(11).ParagraphValues(0), PrintMode)
         Me.FormatLow = ValueFormatter.GetFormatString(TableRows(12).ParagraphValues(0), PrintMode)
         Me.FormatHigh = ValueFormatter.GetFormatString(TableRows(13).ParagraphValues(0), PrintMode)
@@ -112,13 +119,6 @@ Partial Friend NotInheritable Class CurveFitter
         'Output
         LastRow = TableRows(52).ParagraphValues(0)
         PlotStatus.LastRow = TableRows(52).ParagraphValues(0)
-        PrintMode = TableRows(53).ParagraphValues(0)
-        ' A panel value of 1 selects mode 0. Any other value selects mode 2.
-        If PrintMode = 1 Then
-            PrintMode = 0
-        Else
-            PrintMode = 2
-        End If
 
         'Analysis
         Me.SelectedIndex = SpecParser.ReadFirstValue(1, TableRows(1).ParagraphValues(0))
