@@ -28,10 +28,11 @@ Partial Friend NotInheritable Class CurveFitter
             PrevObserved = -1.7E+308
             WeightVector(ObsIndex) = -1.7E+308
             ObservedValues(ObsIndex) = -1.7E+308
+            XStepped = -1.7E+308
         Else
-            ' The residual is observed minus predicted on the raw scale. WeightVector gets the
-            ' same difference after YTransNo is applied, and is missing if either side fails to
-            ' transform.
+            ' The residual is observed minus predicted on the raw scale. WeightVector gets
+            ' predicted minus observed after YTransNo is applied, which the plots negate, and is
+            ' missing if either side fails to transform.
             PrevObserved = XVals(ObsIndex) - AmpBuffer
             ObservedValues(ObsIndex) = PrevObserved
             XStepped = CurveFitRoutines.TransformValue(FitSettings.FPT.YTransNo, AmpBuffer)
@@ -131,9 +132,6 @@ Partial Friend NotInheritable Class CurveFitter
             Call ComputeGradient()
             AmpBuffer = SumPhase
             TempRes = CurveFitRoutines.TransformValue(FitSettings.FPT.XTransNo, YValues(SectionIndexLoop))
-            If FitMode <> 0 Then
-                AmpBuffer = CurveFitRoutines.UntransformValue(FitSettings.FPT.YTransNo, AmpBuffer, FitSettings.FPT.Sgm2, FitSettings.FPT.LogSgm2)
-            End If
 
             If AmpBuffer <> -1.7E+308 Then
                 ' The half-width is TV times the standard error. Both limits are built around the
@@ -145,6 +143,7 @@ Partial Friend NotInheritable Class CurveFitter
                 CoordX = CurveFitRoutines.TransformValue(FitSettings.FPT.YTransNo, CoordX)
                 DataMean = CurveFitRoutines.TransformValue(FitSettings.FPT.YTransNo, DataMean)
                 If FitMode <> 0 Then
+                    AmpBuffer = CurveFitRoutines.UntransformValue(FitSettings.FPT.YTransNo, AmpBuffer, FitSettings.FPT.Sgm2, FitSettings.FPT.LogSgm2)
                     CoordX = CurveFitRoutines.UntransformValue(FitSettings.FPT.YTransNo, CoordX, FitSettings.FPT.Sgm2, FitSettings.FPT.LogSgm2)
                     DataMean = CurveFitRoutines.UntransformValue(FitSettings.FPT.YTransNo, DataMean, FitSettings.FPT.Sgm2, FitSettings.FPT.LogSgm2)
                 End If

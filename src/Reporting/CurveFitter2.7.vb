@@ -141,9 +141,6 @@ Partial Friend NotInheritable Class CurveFitter2
             ' one.
             Alpha2 = LowerCI
             Tail = CurveFitRoutines.Untransform(FitType.FPT.XTransNo, Observed(ColumnPrint))
-            If OutputWidth <> 0 Then
-                Alpha2 = CurveFitRoutines.BiasCorrect(FitType.FPT.YTransNo, Alpha2, FitType.FPT.Sgm2, FitType.FPT.LogSgm2)
-            End If
             If Alpha2 <> -1.7E+308 Then
                 ' The limits are built on the transformed scale as prediction ± TV * Penalty and
                 ' are back-transformed afterwards.
@@ -154,6 +151,7 @@ Partial Friend NotInheritable Class CurveFitter2
                 InitialDamping = CurveFitRoutines.Untransform(FitType.FPT.YTransNo, InitialDamping)
                 ErrorTerm = CurveFitRoutines.Untransform(FitType.FPT.YTransNo, ErrorTerm)
                 If OutputWidth <> 0 Then
+                    Alpha2 = CurveFitRoutines.BiasCorrect(FitType.FPT.YTransNo, Alpha2, FitType.FPT.Sgm2, FitType.FPT.LogSgm2)
                     InitialDamping = CurveFitRoutines.BiasCorrect(FitType.FPT.YTransNo, InitialDamping, FitType.FPT.Sgm2, FitType.FPT.LogSgm2)
                     ErrorTerm = CurveFitRoutines.BiasCorrect(FitType.FPT.YTransNo, ErrorTerm, FitType.FPT.Sgm2, FitType.FPT.LogSgm2)
                 End If
