@@ -387,7 +387,7 @@ Partial Friend NotInheritable Class CurveFitter2
             ReDim PlotData2(sp2.NumRows)
             icount = 0
             For row2 = 1 To FitType.FPT.NumObs
-                If BetaCopy(row2) <> -1.7E+308 Then
+                If Observed(row2) <> -1.7E+308 Then
                     If PrevY(row2) <> -1.7E+308 Then
                         icount = icount + 1
                         PlotData2(icount).X = Observed(row2)
