@@ -273,7 +273,7 @@ ML330:
                         WeightTemp = WeightTemp * Math.Sign(DirectionVector(ParamLoop)) * Math.Sign(UpperBound(ParamLoop) - ParamStart(ParamLoop))
                     End If
 
-                    If (StepCandidate >= WeightTemp) Then
+                    If (DirectionVector(ParamLoop) <> 0 AndAlso StepCandidate >= WeightTemp) Then
                         StepCandidate = WeightTemp
                     End If
 

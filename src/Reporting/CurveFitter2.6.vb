@@ -246,7 +246,7 @@ Line390:
                                 End If
                                 RatioA = RatioA * System.Math.Sign(Direction(ParamIndex)) * System.Math.Sign(UpperTrial(ParamIndex) - StartBeta(ParamIndex))
                             End If
-                            If StepLength >= RatioA Then
+                            If Direction(ParamIndex) <> 0 AndAlso StepLength >= RatioA Then
                                 StepLength = RatioA
                             End If
                         Next ParamIndex

@@ -227,7 +227,7 @@ Partial Friend NotInheritable Class ModelFitter2
 								End If
 								StepScale = StepScale * Math.Sign(Direction(ParamIndex)) * Math.Sign(UpperBounds(ParamIndex) - StartBeta(ParamIndex))
 							End If
-							If BestStep >= StepScale Then BestStep = StepScale
+							If Direction(ParamIndex) <> 0 AndAlso BestStep >= StepScale Then BestStep = StepScale
 						Next
 						If BestStep < InitialStep Then
 							If VerboseLevel = 1 Then
