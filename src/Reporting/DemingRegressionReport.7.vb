@@ -34,14 +34,14 @@ Namespace Reporting
                 ' Cells 1 to 7 are used and cell 0 is never filled.
                 ReDim RowValues(7)
                 RowValues(1) = StringTable.GetString(1000240)
-                RowValues(2) = ValueFormatter.FormatValue(.Beta(1), DecimalFormat.Beta)
-                RowValues(3) = ValueFormatter.FormatValue(.BetaSE(1), DecimalFormat.SD)
+                RowValues(2) = ValueFormatter.FormatValue(.Beta(0), DecimalFormat.Beta)
+                RowValues(3) = ValueFormatter.FormatValue(.BetaSE(0), DecimalFormat.SD)
                 RowValues(4) = .DF
-                RowValues(5) = ValueFormatter.FormatValue(.TStat(1), DecimalFormat.TS)
-                RowValues(6) = ValueFormatter.FormatValue(.PValue(1), DecimalFormat.Prob)
+                RowValues(5) = ValueFormatter.FormatValue(.TStat(0), DecimalFormat.TS)
+                RowValues(6) = ValueFormatter.FormatValue(.PValue(0), DecimalFormat.Prob)
                 ' Only a p-value strictly below Alpha_Test takes the first string. A p-value equal
                 ' to Alpha_Test takes the second.
-                RowValues(7) = If(.PValue(1) < Regression.Alpha_Test, StringTable.GetString(199614), StringTable.GetString(199621))
+                RowValues(7) = If(.PValue(0) < Regression.Alpha_Test, StringTable.GetString(199614), StringTable.GetString(199621))
                 ReportPrinter.WriteRow(RowValues(1), 0, RowValues(2), 0, RowValues(3), RowSpacing, RowValues(4), 0, RowValues(5), 0, RowValues(6), 0, RowValues(7), 0, Document)
 
                 ' Clearing the array makes the next row carry only its label, with every other
@@ -52,12 +52,12 @@ Namespace Reporting
                 ReportPrinter.WriteBlankLine(Document)
 
                 RowValues(1) = StringTable.GetString(1000302)
-                RowValues(2) = ValueFormatter.FormatValue(.Beta(2), DecimalFormat.Beta)
-                RowValues(3) = ValueFormatter.FormatValue(.BetaSE(2), DecimalFormat.SD)
+                RowValues(2) = ValueFormatter.FormatValue(.Beta(1), DecimalFormat.Beta)
+                RowValues(3) = ValueFormatter.FormatValue(.BetaSE(1), DecimalFormat.SD)
                 RowValues(4) = .DF
-                RowValues(5) = ValueFormatter.FormatValue(.TStat(2), DecimalFormat.TS)
-                RowValues(6) = ValueFormatter.FormatValue(.PValue(2), DecimalFormat.Prob)
-                RowValues(7) = If(.PValue(2) < Regression.Alpha_Test, StringTable.GetString(199614), StringTable.GetString(199621))
+                RowValues(5) = ValueFormatter.FormatValue(.TStat(1), DecimalFormat.TS)
+                RowValues(6) = ValueFormatter.FormatValue(.PValue(1), DecimalFormat.Prob)
+                RowValues(7) = If(.PValue(1) < Regression.Alpha_Test, StringTable.GetString(199614), StringTable.GetString(199621))
                 ReportPrinter.WriteRow(RowValues(1), 0, RowValues(2), 0, RowValues(3), RowSpacing, RowValues(4), 0, RowValues(5), 0, RowValues(6), 0, RowValues(7), 0, Document)
 
                 ReDim RowValues(7)
