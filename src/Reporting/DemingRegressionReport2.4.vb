@@ -194,7 +194,7 @@ Partial Friend NotInheritable Class DemingRegressionReport2
 			ReportPrinter.WriteBlankLine(_textDocument)
 
 			ReportPrinter.WriteCells(StringTable.GetString(1178568), 0, _textDocument)
-			If .CusumPValue > _regression.Alpha_Test Then
+			If .CusumPValue >= _regression.Alpha_Test Then
 				ReportPrinter.WriteCells(StringTable.GetString(1178752), 0, _textDocument)
 			Else
 				ReportPrinter.WriteCells(StringTable.GetString(1178823), 0, _textDocument)

@@ -189,7 +189,7 @@ Namespace Reporting
                 Call ReportPrinter.WriteBlankLine(OutputDocument)
 
                 Call ReportPrinter.WriteCells(StringTable.GetString(1180884), 0, OutputDocument)
-                If .CusumPValue > Analysis.Alpha_Test Then
+                If .CusumPValue >= Analysis.Alpha_Test Then
                     Call ReportPrinter.WriteCells(StringTable.GetString(1178752), 0, OutputDocument)
                 Else
                     Call ReportPrinter.WriteCells(StringTable.GetString(1178823), 0, OutputDocument)
