@@ -113,7 +113,7 @@ Namespace Reporting
                     0, _textDocument)
 
 
-                If (groupdata(f).TauPVal < 0.05) Then
+                If (groupdata(f).TauPVal < _regression.Alpha_Test) Then
                     ReportPrinter.WriteCells(StringTable.GetString(1178752), 0, _textDocument)
                 Else
                     ReportPrinter.WriteCells(StringTable.GetString(1178823), 0, _textDocument)
