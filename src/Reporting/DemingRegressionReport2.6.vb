@@ -17,6 +17,8 @@ Partial Friend Class DemingRegressionReport2
 
 		_plotParams.Overlay = 0
 
+		' The loader puts the X variable's name in _yColumnName and the Y variable's in
+		' _xColumnName, so the X axis takes _yColumnName.
 		_axisLabels.XLabel = ProgressReporter.Truncate(_yColumnName, 30)
 		_axisLabels.YLabel = ProgressReporter.Truncate(_xColumnName, 30)
 
@@ -345,7 +347,7 @@ Partial Friend Class DemingRegressionReport2
 
 		D = 0
 		For i As Integer = 1 To p
-			r(i) = r(i - 1) + h(i)
+			r(i) = r(i - 1) + h(rank(i))
 			If Math.Abs(r(i)) > D Then
 				D = Math.Abs(r(i))
 			End If
