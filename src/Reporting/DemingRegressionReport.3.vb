@@ -246,7 +246,7 @@ Namespace Reporting
                 End If
             Next RowCount_Int
 
-            If Regression.NumRowsProcessed = 0 Then
+            If Regression.NumRowsProcessed = 0 Or Regression.NumGroupingLevels = 0 Then
                 ErrorMessage = StringTable.GetString(998875)
                 Exit Sub
             Else

@@ -224,7 +224,7 @@ Partial Friend NotInheritable Class DemingRegressionReport2
 			End If
 		Next
 
-		If _regression.NumRowsProcessed = 0 Then
+		If _regression.NumRowsProcessed = 0 Or _regression.NumGroupingLevels = 0 Then
 			_errorMessage = StringTable.GetString(998875)
 			Exit Sub
 		End If

@@ -166,9 +166,6 @@ Namespace Reporting
             Analysis.MissingCount = 0
 
             For ii = FirstRowIndex To LastRowIndex
-                ' Counted before the filter test, so this counts every row, filtered or not. The
-                ' check after the loop fires only when the range is empty.
-                Analysis.NumRowsProcessed += 1
                 'Notes
                 If ii Mod 100 = 0 Then
                     ProgressReporter.DoEvents2()
@@ -177,7 +174,9 @@ Namespace Reporting
                 End If
 
                 If FilterEngine.IsRowAllowed(ii) Then
-
+                    ' Counted after the filter test, so only allowed rows are counted. The check
+                    ' after the loop fires when no row passes the filter.
+                    Analysis.NumRowsProcessed += 1
 
                     Call CellWriter.ReadRecord _
                          (ii, Analysis.NumGroupingVars, GVar, GVals, ErrorFound)
@@ -254,7 +253,7 @@ Namespace Reporting
             Next ii
 
             'All Data has been read in, if there is no data, then do not proceed with reading in more data.
-            If Analysis.NumRowsProcessed = 0 Then
+            If Analysis.NumRowsProcessed = 0 Or Analysis.NumGroupingLevels = 0 Then
                 ErrorMessage = StringTable.GetString(998875)
                 Exit Sub
             End If
@@ -517,6 +516,10 @@ Namespace Reporting
 
                         ' Compute the cusum statistic.
                         iCnt = 0
+                        For i = 1 To .N
+                            dData(i) = .XData(i)
+                            dData2(i) = .YData(i)
+                        Next i
                         Call Me.ComputePairedTrendTest _
                             (CInt(.N), dData, dData2, .Beta(0), .Beta(1), _
                              .MaxCusum, .CusumZ, .CusumPValue)
