@@ -58,9 +58,9 @@ Partial Friend NotInheritable Class DemingRegressionReport3
             ReportPrinter.Invoke(CellValues(1), 0, CellValues(2), 0, CellValues(3), TauIndent, CellValues(4), 0, CellValues(5), 0, CellValues(6), 0, OutputDocument)
             ReportPrinter.WriteBlankLine(OutputDocument)
             ReportPrinter.WriteCells(StringTable.GetString(1181086), 0, OutputDocument)
-            ' Unlike the decision cell, this note needs a positive tau and compares against a
-            ' fixed 0.05 rather than Alpha_Test.
-            If .Tau > 0 And .TauPVal < 0.05 Then
+            ' Unlike the decision cell, this note also needs a positive tau; both compare
+            ' against Alpha_Test.
+            If .Tau > 0 And .TauPVal < Analysis.Alpha_Test Then
                 ReportPrinter.WriteCells(StringTable.GetString(1178752), 0, OutputDocument)
             Else
                 ReportPrinter.WriteCells(StringTable.GetString(1178823), 0, OutputDocument)
