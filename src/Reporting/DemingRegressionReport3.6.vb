@@ -113,7 +113,7 @@ Partial Friend NotInheritable Class DemingRegressionReport3
                 OutputDocument.PictureSizeFlag = 0
                 ' This uses PlotGroupIndex and ColumnHeaders, the same pair passed to WritePlot,
                 ' while case 1 uses PlotRowIndex and ReportTitles as EditPlot does.
-                ReportPrinter.ResolveSettings(PlotGroupIndex, "Residuals of " & If(Analysis.NumGroupingLevels > 1, " of " & GroupVarName & " = " & ValueFormatter.FormatText(CStr(Analysis.GroupingLabels(i1)), False), ""), 4, 4, 1, ColumnHeaders, RulerCount, OutputLabels, Rulers, Sections, OutputDocument)
+                ReportPrinter.ResolveSettings(PlotGroupIndex, "Residuals of " & PlotLabels.YName & If(Analysis.NumGroupingLevels > 1, " of " & GroupVarName & " = " & ValueFormatter.FormatText(CStr(Analysis.GroupingLabels(i1)), False), ""), 4, 4, 1, ColumnHeaders, RulerCount, OutputLabels, Rulers, Sections, OutputDocument)
         End Select
     End Sub
     Private Sub BuildGroupDemingPlot(i0 As Integer) 'Creates Plot of the data and the regression line for one group
@@ -290,17 +290,17 @@ Partial Friend NotInheritable Class DemingRegressionReport3
         For i = 1 To n
             j = d(i)
             If y(j) > Z1(j) Then
-                Z(j) = J23
+                Z(i) = J23
             ElseIf y(j) < Z1(j) Then
-                Z(j) = J11
+                Z(i) = J11
             Else
-                Z(j) = 0.0#
+                Z(i) = 0.0#
             End If
         Next i
 
         '  Find largest Kolmogorov deviation KS from the sums of ZL(i)
         ks = 0.0#
-        ' ks is the largest absolute partial sum of Z, taken in index order 1 to n.
+        ' ks is the largest absolute partial sum of Z, taken in ranked order 1 to n.
         For i = 1 To n
             Z(i) = Z(i - 1) + Z(i)
             If Math.Abs(Z(i)) > ks Then ks = Math.Abs(Z(i))
