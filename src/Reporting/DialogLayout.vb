@@ -73,7 +73,7 @@ Module DialogLayout
                 ' a column position such as col1Left, col2Left or logLeft.
                 metrics.EndScan()
                 items(116) = metrics.BuildSizedButton(_ButtonType.TextBox_3, "SigR1Row", "SigR1Col", 33, 0, controlWidth, col1Left, hSpacing, "", 0, 0, 0, 0)
-                items(117) = metrics.BuildSizedButton(_ButtonType.TextBox_3, "SigR1Col", "SigR1Col", 34, 0, controlWidth, col2Left, hSpacing, "", 0, 0, 0, 0)
+                items(117) = metrics.BuildSizedButton(_ButtonType.TextBox_3, "SigR1Row", "SigR1Col", 34, 0, controlWidth, col2Left, hSpacing, "", 0, 0, 0, 0)
                 metrics.BeginScan()
 
                 items(66) = metrics.BuildLabelTitle("Data Row", 0, 0, 0, 0)
