@@ -796,7 +796,7 @@ Namespace Reporting
                     ' control must be made in both.
                     title = StringTable.GetString(577829)
                     maxIndex = 40
-                    ' Slots run from 0 to 40; the highest written below is 33.
+                    ' Slots run from 0 to 40; the highest written below is 34.
                     ReDim items(maxIndex)
                     layout.Push(170, 200)
                     items(25) = layout.BuildHeadingPanel(StringTable.GetString(597242), 0, 0, 0)
@@ -805,7 +805,7 @@ Namespace Reporting
                     items(1) = layout.BuildPlainControl(_ButtonType.TextBoxSingleVar_5, StringTable.GetString(702833), StringTable.GetString(575152), 2727, 0, 0, 0, "", 0, 0, 0)
                     ' A negative spacer (-8) comes before check box 10, which passes 205 where the
                     ' others pass 0.
-                    items(33) = layout.BuildSpacer(-8)
+                    items(34) = layout.BuildSpacer(-8)
                     items(10) = layout.BuildCheckBox(StringTable.GetString(702886), 1, 2728, 205, "", 0, 0)
                     items(3) = layout.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(702919), StringTable.GetString(600304), 2729, 3, 410, 0, 0, "", 0, 0)
                     items(4) = layout.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(577377), StringTable.GetString(600304), 2730, 3, 410, 0, 0, "", 0, 0)
