@@ -247,8 +247,8 @@ ShowError:
 							_errorMessage = _messages(31)
 							Exit Sub
 						End If
-						' Negative inputs are clamped to zero before any conversion.
-						If _distance < 0 Then
+						' Negative distance inputs are clamped to zero; covariance input keeps its sign.
+						If _distance < 0 And RowCount <> 1 Then
 							_distance = 0
 						End If
 						If RowCount = 1 Then
