@@ -150,6 +150,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
             UpdateDistances()
         Else
             _stepCursor = _itemCount
+            _dimensionCursor = _itemCount
         End If
     End Sub
 
