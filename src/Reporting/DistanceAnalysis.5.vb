@@ -93,7 +93,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
             RunIterations()
             ' Later passes overwrite _coordinates, so only this snapshot keeps the configuration
             ' of dimension VisibleRows for restoring at the end.
-            If _stepCursor = VisibleRows Then
+            If _stepCursor = System.Math.Min(System.Math.Max(VisibleRows, ReplicateCount), LastRow) Then
                 ReDim _bestCoordinates(_stepCursor, _itemCount)
                 ReDim _savedWeights(SignificantDigits)
                 For _rowCursor = 1 To SignificantDigits
@@ -111,7 +111,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
             _clusterSizes(_dimensionCursor) = _exitCode
         Next
 
-        _stepCursor = VisibleRows
+        _stepCursor = System.Math.Min(System.Math.Max(VisibleRows, ReplicateCount), LastRow)
         For _rowCursor = 1 To _stepCursor
             For _columnCursor = 1 To _itemCount
                 _coordinates(_rowCursor, _columnCursor) = _bestCoordinates(_rowCursor, _columnCursor)
