@@ -304,11 +304,12 @@ Partial Friend NotInheritable Class DistanceAnalysis
                     Next
                 Next
 
-                ' The stress for this step is already known, so ComputeNorms is not run again and
-                ' the coordinates are only centred and scaled.
+                ' The stress for this step is already known. The coordinates are centred and
+                ' scaled, and ComputeNorms refreshes the distances, fitted values and stress parts.
                 _nextStress = _currentStress
                 _convergedFlag = 1
                 Call CenterAndScale()
+                Call ComputeNorms()
 
                 Exit Sub
             Else
