@@ -125,7 +125,7 @@ Module DistributionEstimators
                 fit.LowerLimit = fit.Mean - factor * fit.Sigma
             Case 7
                 factor = NormalDistribution.NoncentralTQuantile(1 - fit.Alpha, df, shift) / rootN
-                fit.LowerLimit = fit.Mean + factor * fit.Sigma
+                fit.UpperLimit = fit.Mean + factor * fit.Sigma
             Case 8
                 FindBounds(fit)
                 If fit.BreakPoint = 0 Then
@@ -643,9 +643,9 @@ Module DistributionEstimators
         ' For a whole depth both indexes are the same. This gives sorted(3) for count 10, and the
         ' mean of sorted(3) and sorted(4) for count 11.
         lowerValue = (sorted(CInt(Int(hingeDepth))) + sorted(CInt(Int(hingeDepth + 0.5)))) / 2
-        ' CInt rounds half to even, so depth 3.5 gives 4. That differs from position 3, so the
+        ' A half depth rounds up, so depth 3.5 gives 4. That differs from position 3, so the
         ' upper hinge is averaged too.
-        hingeIndex = CInt(hingeDepth)
+        hingeIndex = CInt(Int(hingeDepth + 0.5))
         upperHinge = sorted(count - position + 1)
         If position <> hingeIndex Then
             upperHinge = (upperHinge + sorted(count - position)) / 2
