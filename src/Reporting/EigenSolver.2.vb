@@ -286,9 +286,9 @@ Partial Module EigenSolver
                 If FMid * SignOld > 0.0# Then FLo = FLo / 2.0#
             End If
         Next Iter
-        ' All MaxIters steps ran without meeting either tolerance. Status 3 is also returned when
-        ' LoLimit itself meets the target.
-        Status = 3
+        ' All MaxIters steps ran without meeting either tolerance. Status 5 marks this case, and
+        ' Result holds the last estimate.
+        Status = 5
     End Sub
 
     Public Sub UpperTailProbabilities(ByRef Count As Integer, ByRef Values() As Double, ByRef Probs() As Double, ByRef Method As Integer)
