@@ -97,7 +97,7 @@ Partial Module EigenSolver
                                 If h < p(i) Then p(i) = h
                                 If p(i) < 0 Then p(i) = 0
                             Else
-                                p(j) = -1.7E+308
+                                p(i) = -1.7E+308
                             End If
                         End If
                     Next j
