@@ -255,10 +255,10 @@ Partial Module EigenSolver
                 Next
         End Select
 
-        ' This counts every factor with a nonzero row count, including the single factor of case
-        ' 1, which the branch above did not count.
+        ' This counts the single factor of case 1 when its row count is nonzero, which the branch
+        ' above did not count. Cases 7 and 10 already counted their factors.
         For Idx = 1 To FactorCnt
-            If (TStat.RowCnt(Idx) <> 0) Then
+            If (FactorCnt = 1 AndAlso TStat.RowCnt(Idx) <> 0) Then
                 TStat.ItemCnt = TStat.ItemCnt + 1
             End If
         Next
