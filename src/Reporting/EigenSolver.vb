@@ -248,7 +248,7 @@ Partial Module EigenSolver
                     End If
                 Else
                     If _parameters.DFerror > _parameters.DFErrorMax Then
-                        b = NormalDistribution.ComputeNormalQuantile(c)
+                        b = NormalDistribution.ComputeNormalQuantile(0.5 + 0.5 * c)
                         A = NormalDistribution.ComputeNormalQuantile(1.0 - 0.5 * (1.0 - c) / t)
                     Else
                         Y = 1.0 - c
