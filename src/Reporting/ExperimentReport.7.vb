@@ -95,7 +95,7 @@ Partial Friend NotInheritable Class ExperimentReport
 		End If
 		FirstTerm = 0
 		If RepeatCount > 0 Then
-			For TermIndex = 1 To TotalColumns
+			For TermIndex = 1 To RepeatCount
 				' Each pooled effect adds N/4 × effect² to the sum of squares, so N = 16 and
 				' effect 2 add 16.
 				FirstTerm += RowCountN / 4 * Highs(Counts(TermIndex)) * Highs(Counts(TermIndex))
