@@ -61,6 +61,9 @@ Partial Friend NotInheritable Class ExperimentReport
 					Else
 						MinRatio = 1
 					End If
+				Else
+					RatioValue = -1.7E+308
+					MinRatio = -1.7E+308
 				End If
 			Else
 				' Near-lowest Double marks "no error estimate"; the Epsilon test below then picks
