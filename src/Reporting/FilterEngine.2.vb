@@ -39,10 +39,11 @@ Partial Module FilterEngine
                     ElseIf CurrentChar = StringTable.GetString(545872) And InName = True Then
                         CharIndex = CharIndex + 1
                         CurrentChar = Mid(Name, CharIndex, 1)
+                        Temp = ""
                         While InStr(StringTable.GetString(1032018), CurrentChar) > 0
                             Temp = Temp & CurrentChar
-                            CurrentChar = Mid(Name, CharIndex, 1)
                             CharIndex = CharIndex + 1
+                            CurrentChar = Mid(Name, CharIndex, 1)
                             If CharIndex > LenName Then
                                 Exit While
                             End If
@@ -395,7 +396,7 @@ StartOver:
                         PrevChar = StringTable.GetString(433444)
                     End If
 
-                    If Position + Len(OldName) < Len(Work) Then
+                    If Position + Len(OldName) <= Len(Work) Then
                         NextChar = Mid(Work, Position + Len(OldName), 1)
                         Offset = 0
                         Do While NextChar = StringTable.GetString(50054)
