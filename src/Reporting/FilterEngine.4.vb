@@ -118,6 +118,7 @@ Partial Module FilterEngine
                 Else
                     inQuote = True
                     quoteCount = 1
+                    hasContent = False
                 End If
                 result = result + Chr(39)
             ElseIf ch = Chr(34) Then
@@ -186,6 +187,7 @@ Partial Module FilterEngine
                 Else
                     inQuote = True
                     quoteCount = 1
+                    hasContent = False
                 End If
                 result = result + Chr(39)
             ElseIf ch = DataTypes.TermSeparator Then
