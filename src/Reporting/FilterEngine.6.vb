@@ -25,7 +25,7 @@ Partial Module FilterEngine
         For termIndex = 1 To termCount ' Parsing left to right.
             If terms(termIndex) <> "" Then
                 '
-                text = CollapseGroups(text)
+                text = CollapseGroups(terms(termIndex))
                 text = ReplaceOperatorWords(text)
                 text = Replace(text, StringTable.GetString(249297), StringTable.GetString(37189))
                 text = Replace(text, StringTable.GetString(428013), StringTable.GetString(36888))
@@ -245,6 +245,7 @@ Partial Module FilterEngine
                             Else
                                 inQuote = True
                                 depth = 1
+                                sawContent = False
                             End If
                             '
                             result = result & StringTable.GetString(428182)
