@@ -74,9 +74,9 @@ Partial Module FilterEngine
                         ' unfiltered formatting. This loop is empty unless the total shrank.
                         For clearRow = .DocumentState.EvalData(0).RowTotals + 1 To previousTotal
                             AppContext.ActiveDocument.GridWindow.ActiveSheet.Rows(clearRow - 1).ResetBackColor()
-                            If AppContext.ActiveDocument.GridWindow.ActiveSheet.Rows(clearRow - 1).Tag = False Then
+                            If Not resetCounts And AppContext.ActiveDocument.GridWindow.ActiveSheet.Rows(clearRow - 1).Tag = False Then
                                 .DocumentState.IncludedCount -= 1
-                            Else
+                            ElseIf Not resetCounts Then
                                 .DocumentState.ExcludedCount -= 1
                             End If
                             AppContext.ActiveDocument.GridWindow.ActiveSheet.Rows(clearRow - 1).Tag = False
@@ -188,9 +188,9 @@ Finish:
                     ' Earlier rows are refiltered only when a relevant column changed.
                     If toRow < .DocumentState.EvalData(0).RowTotals Then
                         inFilter = IsColumnInFilterRange(firstColumn, lastColumn)
-                        ' Only the silent recalculation sets changed, so the group scan runs only
-                        ' after a silent recalculation that reported a change.
-                        If changed And Not inFilter Then
+                        ' The group scan runs only after a silent or non-silent recalculation
+                        ' that reported a change.
+                        If (changed Or anyChanged) And Not inFilter Then
                             For column = firstColumn To lastColumn
                                 For groupIndex = 1 To AppContext.ActiveDocument.GridWindow.SheetInfo.GroupCount
                                     For entry = 1 To AppContext.ActiveDocument.GridWindow.SheetInfo.Groups(groupIndex).ColumnCount
