@@ -142,9 +142,9 @@ Partial Module FilterEngine
 
             If quiet = False Then
                 CellWriter.GlobalStatus("", True, True) 'Clear the current task.
-                AppContext.ActiveDocument.GridForm.TableLayoutPanel1.ResumeLayout()
-                System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             End If
+            AppContext.ActiveDocument.GridForm.TableLayoutPanel1.ResumeLayout()
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 
 
             'Reset the codebook arrow if there is one
