@@ -253,6 +253,7 @@ Module FilterFileUtilities
             ' Keeps the text strictly between the first and last separator. For example, with
             ' separators at positions 3 and 10, Left keeps 9 characters and Right keeps the last
             ' 6, which are characters 4 to 9.
+            If barraF <= barraI Then Return ""
             c = Left(CmdLinux, (barraF - 1))
             c = Right(c, (barraF - barraI - 1))
             If Len(c) > 25 Then c = Left(c, 25) & StringTable.GetString(554107)
