@@ -342,6 +342,7 @@ Partial Module FitModelInitializer
                 BindParameterBounds(boundIndex, fit, group, errorFlag)
                 If errorFlag = 1 Then Exit Sub
                 FindReferencePoints(yMid, xMid, yFirst, xFirst, yLast, xLast, pointIndex, group)
+                yLimit = fit.FPT.YTranMax
                 startValues(1) = yLimit
                 If yMid Then
                     ' A zero y is replaced by 0.01 to avoid dividing by zero.
@@ -375,6 +376,7 @@ Partial Module FitModelInitializer
                 BindParameterBounds(boundIndex, fit, group, errorFlag)
                 If errorFlag = 1 Then Exit Sub
                 FindReferencePoints(yMid, xMid, yFirst, xFirst, yLast, xLast, pointIndex, group)
+                yLimit = fit.FPT.YTranMax
                 startValues(1) = yLimit
                 If yMid Then
                     ratioMid = Math.Abs(startValues(1) / Math.Abs(yMid) - 1)
@@ -665,7 +667,7 @@ Partial Module FitModelInitializer
                     Dim logXLast As Double
                     logXLast = Math.Log(xLast)
                     yAtMid = yMid - yFirst
-                    yAtThird = yFirst - yLast
+                    yAtThird = yMid - yLast
                     logDiffFirst = logXMid - logXFirst
                     logDiffLast = logXMid - logXLast
                     xAtMid = xMid - xFirst
@@ -679,7 +681,7 @@ Partial Module FitModelInitializer
                         If startValues(2) Then
                             startValues(3) = startValues(3) / startValues(2)
                             startValues(2) = yAtMid / logDiffFirst - startValues(3) * xAtMid / logDiffFirst
-                            startValues(1) = yFirst - startValues(2) * logXMid - startValues(3) * xMid
+                            startValues(1) = yMid - startValues(2) * logXMid - startValues(3) * xMid
                             ' p1 is still on the log scale. exp(400) is near 5e173, so at 400 or
                             ' more p1 is set to 1000 instead.
                             If startValues(1) < 400 Then
@@ -747,7 +749,7 @@ Partial Module FitModelInitializer
                 Else
                     startValues(3) = 1
                 End If
-                startValues(2) = yFirst + startValues(3) * logXMid
+                startValues(2) = yFirst + startValues(3) * xFirst
                 CopyStartValues(group, startValues)
             Case 28
                 group.Model = StringTable.GetString(932978)
