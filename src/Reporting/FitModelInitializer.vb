@@ -53,7 +53,7 @@ Partial Module FitModelInitializer
         yLast = group.D(group.NumObs).YTran
         xLast = group.D(group.NumObs).XTran
         index = group.NumObs
-        Do While yLast = -1.7E+308 Or xLast = -1.7E+308 And index >= 1
+        Do While (yLast = -1.7E+308 Or xLast = -1.7E+308) And index > 1
             index = index - 1
             yLast = group.D(index).YTran
             xLast = group.D(index).XTran
@@ -61,7 +61,7 @@ Partial Module FitModelInitializer
         index = Int(group.NumObs / 2 + 0.5)
         yMid = group.D(index).YTran
         xMid = group.D(index).XTran
-        Do While yMid = -1.7E+308 Or xMid = -1.7E+308 And index <= group.NumObs
+        Do While (yMid = -1.7E+308 Or xMid = -1.7E+308) And index < group.NumObs
             index = index + 1
             yMid = group.D(index).YTran
             xMid = group.D(index).XTran
@@ -69,7 +69,7 @@ Partial Module FitModelInitializer
         yFirst = group.D(1).YTran
         xFirst = group.D(1).XTran
         index = 1
-        Do While yFirst = -1.7E+308 Or xFirst = -1.7E+308 And index <= Int(group.NumObs / 2 + 0.5)
+        Do While (yFirst = -1.7E+308 Or xFirst = -1.7E+308) And index < Int(group.NumObs / 2 + 0.5)
             index = index + 1
             yFirst = group.D(index).YTran
             xFirst = group.D(index).XTran
