@@ -244,7 +244,7 @@ Partial Friend NotInheritable Class FitReportWriter
         If d.Dbl = 2 Then
             ScaleVar = CStr(CSng(d.FPT.Beta(1)))
         Else
-            ScaleVar = CStr(1.0F)
+            ScaleVar = CStr(d.FPT.Beta(1))
         End If
         ConS = "+ "
         ' Con1 is raised before each use, so the first term takes Beta(2), after the intercept.
