@@ -204,7 +204,7 @@ Partial Friend NotInheritable Class FitReportWriter
 							End If
 							' OldBeta serves here as the step factor, shrunk to the smallest limit
 							' so no parameter crosses a bound.
-							If OldBeta >= StepLimit Then
+							If Iterat.T0(i) <> 0.0# AndAlso OldBeta >= StepLimit Then
 								OldBeta = StepLimit
 							End If
 						Next
