@@ -154,6 +154,7 @@ Partial Friend NotInheritable Class FitReportWriter
 		CF.StoreYhat = SpecParser.ReadFirstValue(0, Sections(83).iArray(0))
 		CF.StoreResid = SpecParser.ReadFirstValue(0, Sections(84).iArray(0))
 		CF.StoreLCL = SpecParser.ReadFirstValue(0, Sections(85).iArray(0))
+		CF.StoreUCL = SpecParser.ReadFirstValue(0, Sections(86).iArray(0))
 		CF.StoreFlag = CF.StoreYhat + CF.StoreResid + CF.StoreLCL + CF.StoreUCL
 		CF.ShowProbPlotRaw = Sections(89).iArray(0)
 		CF.ShowProbPlotTrans = Sections(90).iArray(0)
