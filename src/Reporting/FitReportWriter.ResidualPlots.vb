@@ -413,9 +413,9 @@ Partial Friend NotInheritable Class FitReportWriter
                 fit.ResidRaw(fit.Row) = -1.7E+308
                 If (rawValue <> -1.7E+308) Then
                     fit.ResidRaw(fit.Row) = rawValue
-                    rawValue = CurveFitRoutines.InverseTransform(fit.FPT.YTransNo, fit.YTran(fit.Row))
-                    If (rawValue <> -1.7E+308) Then
-                        fit.ResidRaw(fit.Row) = fit.ResidRaw(fit.Row) - rawValue
+                    Dim obsValue As Double = CurveFitRoutines.InverseTransform(fit.FPT.YTransNo, fit.YTran(fit.Row))
+                    If (obsValue <> -1.7E+308) Then
+                        fit.ResidRaw(fit.Row) = fit.ResidRaw(fit.Row) - obsValue
                     Else
                         fit.ResidRaw(fit.Row) = -1.7E+308
                     End If
