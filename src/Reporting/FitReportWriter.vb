@@ -25,8 +25,8 @@ Partial Friend NotInheritable Class FitReportWriter
             Case 1
                 Dim Count As Integer
 
-                d.FPT.InnLimit = 8
-                d.FPT.InnNumerLimit = 8
+                d.FPT.InnLimit = 16
+                d.FPT.InnNumerLimit = 16
                 ' ReDim gives indices 0 to InnLimit. Count is raised before each write, so chosen
                 ' terms fill slots 1 to Count and slot 0 stays unused.
                 ReDim d.FPT.Add(d.FPT.InnLimit)
