@@ -143,6 +143,8 @@ Partial Friend NotInheritable Class FitReportWriter2
             0, Cells(84).Values(0))
         d.StoreLCL = SpecParser.ReadFirstValue( _
             0, Cells(85).Values(0))
+        d.StoreUCL = SpecParser.ReadFirstValue( _
+            0, Cells(86).Values(0))
         d.StoreFlag = d.StoreYhat + d.StoreResid + d.StoreLCL + d.StoreUCL
         d.ShowProbPlotRaw = Cells(89).Values(0)
         d.ShowProbPlotTrans = Cells(90).Values(0)
