@@ -35,8 +35,8 @@ Partial Friend NotInheritable Class FitReportWriter2
         Select Case d.FPT.ModelClass
             Case 0
             Case 1
-                d.FPT.InnLimit = 8
-                d.FPT.InnNumerLimit = 8
+                d.FPT.InnLimit = 16
+                d.FPT.InnNumerLimit = 16
                 ReDim d.FPT.Add(d.FPT.InnLimit), d.FPT.Inn(d.FPT.InnLimit), d.FPT.Mult(d.FPT.InnLimit)
                 ' Checked terms are packed from slot 1 in the order these tests run, not by cell
                 ' number. Slot 0 and unfilled slots keep the ReDim default of 0.
