@@ -287,6 +287,8 @@ Var01:
 
                                 T00 = .StepSize
                                 For L = 1 To .FPT.NumParms
+                                    ' A parameter with no move sets no cap.
+                                    SqErrda = 1.7E+308
                                     If .T0(L) < 0.0 Then
                                         ' The step is capped at the fraction of T0 that reaches
                                         ' this bound. Logs keep the ratio from overflowing. With
