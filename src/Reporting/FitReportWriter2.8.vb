@@ -448,9 +448,9 @@ Partial Friend NotInheritable Class FitReportWriter2
         ' ResidRaw ends up as ComputeTransform(YYHat) minus ComputeTransform(YTran), i.e. fitted
         ' minus observed on that scale. If either transform returns the missing marker, the raw
         ' residual stays missing.
-        Va = CurveFitRoutines.ComputeTransform(FitType1.FPT.YTransNo, FitType1.YTran(FitType1.Row))
-        If Va <> -1.7E+308 Then
-          FitType1.ResidRaw(FitType1.Row) = FitType1.ResidRaw(FitType1.Row) - Va
+        Dim Vb As Double = CurveFitRoutines.ComputeTransform(FitType1.FPT.YTransNo, FitType1.YTran(FitType1.Row))
+        If Vb <> -1.7E+308 Then
+          FitType1.ResidRaw(FitType1.Row) = FitType1.ResidRaw(FitType1.Row) - Vb
         Else
           FitType1.ResidRaw(FitType1.Row) = -1.7E+308
         End If
