@@ -236,8 +236,8 @@ Partial Friend NotInheritable Class FitReportWriter2
 
                     CompareFits(fits(modelNo), _
                                 initFits(modelNo))
-                    If initFits(modelNo).FormError IsNot Nothing Then
-                        errorText = initFits(modelNo).FormError
+                    If fits(modelNo).FormError IsNot Nothing Then
+                        errorText = fits(modelNo).FormError
                         GoTo Completed
                     End If
 
@@ -393,8 +393,8 @@ Partial Friend NotInheritable Class FitReportWriter2
 
                 CompareFits(fits(best), _
                             initFits(best))
-                If initFits(best).FormError IsNot Nothing Then
-                    errorText = initFits(best).FormError
+                If fits(best).FormError IsNot Nothing Then
+                    errorText = fits(best).FormError
                     GoTo Completed
                 End If
 
