@@ -90,7 +90,15 @@ Partial Friend NotInheritable Class GridBuilder
         ' TotalRows; the loop end is fixed before the loop starts.
         For _criticalSection = 1 To groupLimit
 
-            If RowVector(_criticalSection) = 0 Then
+            If _criticalSection <= TotalRows AndAlso RowVector(_criticalSection) = 0 Then
+
+                For _currentRow2 = 1 To _rowCount
+
+                    If _dataRecords(_currentRow2)._recordGroup > _criticalSection Then
+                        _dataRecords(_currentRow2)._recordGroup = _dataRecords(_currentRow2)._recordGroup - 1
+                    End If
+
+                Next
 
                 For _innerIndex = _criticalSection + 1 To TotalRows
                     _rightMargin = _innerIndex - 1
@@ -105,6 +113,7 @@ Partial Friend NotInheritable Class GridBuilder
                 Next
 
                 TotalRows = TotalRows - 1
+                _criticalSection = _criticalSection - 1
             End If
 
         Next
