@@ -45,9 +45,9 @@ Partial Friend NotInheritable Class GridBuilder
             _chiSquare = _matrixB(_pivotRow, _pivotColumn)
             _pivotC = _inputMatrix(_pivotRow, _pivotColumn)
 
-            ' Only the first two pivots are checked against Epsilon. The third matrix's entries
+            ' All three pivots are checked against Epsilon. The third matrix's entries
             ' are scaled only when its pivot is positive.
-            If _chiSquare < ReportSettings.Epsilon Then
+            If _chiSquare < ReportSettings.Epsilon OrElse _pivotC < ReportSettings.Epsilon Then
                 _maxCount = -1
                 Exit Sub
             End If
