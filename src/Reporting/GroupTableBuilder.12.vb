@@ -158,13 +158,13 @@ Namespace Reporting
           frm.Parms.XYData = CType(plt.Clone(), ScatterPlots.PlotArrayType())
 
           'Display the RosePlot form.
-          AppContext.ActiveDocument.Create2().ShowDialog()
+          frm.ShowDialog()
           ' A cancelled dialog keeps the previous settings string.
-          If Not AppContext.ActiveDocument.Create2().Cancelled Then
+          If Not frm.Cancelled Then
             Annotations(BorderWidth).InitValues(0) = frm.Parms.InString
           End If
 
-          AppContext.ActiveDocument.Create2().Dispose()
+          frm.Dispose()
 
         End If
 
