@@ -124,11 +124,11 @@ Friend NotInheritable Partial Class GroupTableBuilder
 						plotForm.InParms.SPL.GraphicsInitType = 2
 						plotForm.InParms.InString = Annotations(SortOrder).Values(0)
 						plotForm.InParms.XYData = plotData.Clone
-						AppContext.ActiveDocument.Create2().ShowDialog()
+						plotForm.ShowDialog()
 						' A cancelled dialog keeps the stored options string, so the render below
 						' then uses the unedited options.
-						If Not AppContext.ActiveDocument.Create2().Cancelled Then Annotations(SortOrder).Values(0) = plotForm.InParms.InString
-						AppContext.ActiveDocument.Create2().Dispose()
+						If Not plotForm.Cancelled Then Annotations(SortOrder).Values(0) = plotForm.InParms.InString
+						plotForm.Dispose()
 					End If
 					RunRosePlot(parms, plotData, Annotations(SortOrder).Values(0))
 
