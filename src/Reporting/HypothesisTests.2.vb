@@ -147,7 +147,7 @@ Partial Module HypothesisTests
         sum4 = 0
         For t = 1 To numGroups
             sum4 = sum4 + sigma(t)
-            sum5 = sum5 + sigma(t) * sigma(t) / groupCounts(t)
+            If groupCounts(t) > 0 Then sum5 = sum5 + sigma(t) * sigma(t) / groupCounts(t)
         Next t
         meanSquare = sum4 / totalRanked
         ' SSb is zero when every squared rank is equal, and the statistic is then set to 0.
