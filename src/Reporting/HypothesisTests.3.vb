@@ -40,7 +40,7 @@ Public Sub ComputeMannWhitney(ByRef d As Boundaries.MannWhitneytype)
                     Us = Ur
                 End If
                 'These are the two probabilites
-                mCof = MannWhitneyExactProbability(i1, i2, d.SumRanks(d.G1))
+                mCof = MannWhitneyExactProbability(i1, i2, Us + n1)
                 ' At or below the midpoint, the exact routine gives the lower tail directly. Above
                 ' it, the complement is the lower tail.
                 If Ur <= cDev Then
