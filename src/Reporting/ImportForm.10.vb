@@ -243,7 +243,10 @@ Namespace Reporting
                                 AppContext.ActiveDocument.GetDataForm().ValueLabelSets.Sets(AppContext.ActiveDocument.GetDataForm().ValueLabelSets.NumSets).Name = labelSetName
                             End If
                             varInfo.ValueLabel = StringTable.GetString(427778) & labelSetName & StringTable.GetString(36888)
-                            CellWriter.SetVariableInfo(ImportModels.ChartColumnCodes.Labels, labelVarNo, varInfo) 'Save name of value labels set used for variable
+                            If SourceFile.ImportVar.Contains(_varCount - numVars + labelVarNo) Then
+                                columnIndex = Array.IndexOf(SourceFile.ImportVar, _varCount - numVars + labelVarNo)
+                                CellWriter.SetVariableInfo(ImportModels.ChartColumnCodes.Labels, columnIndex, varInfo) 'Save name of value labels set used for variable
+                            End If
                         End If
                     Next
                     'Check number of cases with invalid characters for current encoding setting
