@@ -263,13 +263,13 @@ Partial Friend NotInheritable Class ImportForm
 			For i As Integer = 1 To numTables
 				If IsNumeric(SourceFile.TablesImportedName(i - 1)) Then
 					If CInt(SourceFile.TablesImportedName(i - 1)) <= _columnOrder(_importMode) Then
-						SourceFile.TablesImported(i - 1) = CInt(SourceFile.TablesImportedName(i - 1))
+						SourceFile.TablesImported(SourceFile.NumTablesImported) = CInt(SourceFile.TablesImportedName(i - 1))
 						SourceFile.NumTablesImported = SourceFile.NumTablesImported + 1
 					End If
 				Else
 					For n As Integer = 1 To _importMode
 						If UCase(TableNames(_columnOrder(n) - 1)) = UCase(SourceFile.TablesImportedName(i - 1)) Then
-							SourceFile.TablesImported(i - 1) = n
+							SourceFile.TablesImported(SourceFile.NumTablesImported) = n
 							SourceFile.NumTablesImported = SourceFile.NumTablesImported + 1
 						End If
 					Next n
