@@ -126,7 +126,12 @@ Partial Friend NotInheritable Class ImportForm
 
             If _varCount > 0 Then
                 n = 0
-                ReDim Preserve Rows(_varCount)
+                For j = 1 To SourceFile.LinesPerObs
+                    n = n + nNamesPerLine(j)
+                Next
+                If n < _varCount Then n = _varCount
+                ReDim Preserve Rows(n)
+                n = 0
                 If SourceFile.VarNamesRow > 0 Then
                     For j = 1 To SourceFile.LinesPerObs
                         If SourceFile.Delimiter <> StringTable.GetString(50054) Then
