@@ -307,8 +307,9 @@ Partial Friend NotInheritable Class ImportForm
             Cursor.Current = Cursors.Default
             MsgBox(ReportSettings.MessageTexts(484) & StringTable.GetString(327846) & Format(Err.Number, "") & StringTable.GetString(50054) & ErrorToString(Err.Number), MsgBoxStyle.OkOnly)
             HasError = True
+        Finally
+            _reader.CloseFile()
         End Try
-        _reader.CloseFile()
 
     End Sub
 
