@@ -5,7 +5,7 @@ Partial Friend NotInheritable Class ImportForm
   Private Sub LoadValueTable(ByVal bReadVarNames As Boolean)
     Dim strBuf As String
     Dim ColNo As Integer
-    Dim i As Integer, ObjNo As Integer, ItmNo As Integer
+    Dim i As Integer, ObjNo As Integer, ItmNo As Integer, VarOffset As Integer
     Dim FirstLineObjItm As Integer, StartCol As Integer, j As Integer, c As Integer, LineNumber As Integer
 
     Try
@@ -36,20 +36,22 @@ Partial Friend NotInheritable Class ImportForm
         End If
 
         StartCol = 1
+        VarOffset = 0
 
         For ObjNo = 1 To Me.SourceFile.LinesPerObs
           Me._reader.ReadLine(strBuf)
 
           For ItmNo = 1 To ValuesPerLine(ObjNo)
-            ' The variable number is the item number offset by the value count of the previous
-            ' line of the record.
-            i = ItmNo + ValuesPerLine(ObjNo - 1)
+            ' The variable number is the item number offset by the value counts of all earlier
+            ' lines of the record.
+            i = ItmNo + VarOffset
 
             If Me.SourceFile.ImportVar.Contains(i) Then
               StartCol = Array.IndexOf(Me.SourceFile.ImportVar, i)
               CellWriter.SetCell(Trim(Mid(strBuf, FieldStarts(ObjNo, ItmNo), FieldLengths(ObjNo, ItmNo))), LineNumber, StartCol)
             End If
           Next ItmNo
+          VarOffset = VarOffset + ValuesPerLine(ObjNo)
 
           ' A record cut short by end of file keeps the values read so far.
           If Me._reader.EndOfFile() Then Exit For
