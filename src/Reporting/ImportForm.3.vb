@@ -96,7 +96,7 @@ Partial Friend NotInheritable Class ImportForm
             HasError = False
             _varCount = 1
             LoadedRows = 1
-            ReDim _cellValues(LoadedRows, _varCount)
+            ReDim _cellValues(DefaultPreviewRows, _varCount)
             ' Rows is indexed from 1, so ReDim Rows(1) gives exactly one usable entry.
             ReDim Rows(1)
             Rows(1).Name = StringTable.GetString(473774)
@@ -255,7 +255,9 @@ Partial Friend NotInheritable Class ImportForm
             sv = Nothing
 
         Catch errex As Exception
-
+            Dim msg As String
+            msg = ReportSettings.MessageTexts(484) & StringTable.GetString(327846) & Format(Err.Number, "") & StringTable.GetString(50054) & ErrorToString(Err.Number)
+            MsgBox(msg, MsgBoxStyle.OkOnly, Nothing)
         End Try
 
         SeriesBuilder.ShowDefaultCursor()
