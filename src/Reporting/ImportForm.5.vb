@@ -150,6 +150,7 @@ Partial Friend NotInheritable Class ImportForm
                 If keyData = Keys.Left Then
                     If FPSPreview_Sheet1.ActiveColumnIndex > 0 Then
                         FPSPreview_Sheet1.ActiveColumnIndex -= 1
+                        FPSPreview_Sheet1.Models.Selection.ClearSelection()
                         FPSPreview_Sheet1.Models.Selection.AddSelection(-1, FPSPreview_Sheet1.ActiveColumnIndex, -1, 1) 'Select the selected column
                         FPSPreview.ShowColumn(0, FPSPreview_Sheet1.ActiveColumnIndex, FarPoint.Win.Spread.HorizontalPosition.Right) 'Scroll to the column
                         OnActiveColumnChanged(FPSPreview_Sheet1.ActiveColumnIndex)
@@ -159,6 +160,7 @@ Partial Friend NotInheritable Class ImportForm
                 ElseIf keyData = Keys.Right Then
                     If FPSPreview_Sheet1.ActiveColumnIndex < FPSPreview_Sheet1.ColumnCount - 1 Then
                         FPSPreview_Sheet1.ActiveColumnIndex = FPSPreview_Sheet1.ActiveColumnIndex + 1
+                        FPSPreview_Sheet1.Models.Selection.ClearSelection()
                         FPSPreview_Sheet1.Models.Selection.AddSelection(-1, FPSPreview_Sheet1.ActiveColumnIndex, -1, 1) 'Select the selected column
                         FPSPreview.ShowColumn(0, FPSPreview_Sheet1.ActiveColumnIndex, FarPoint.Win.Spread.HorizontalPosition.Right) 'Scroll to the column
                         OnActiveColumnChanged(FPSPreview_Sheet1.ActiveColumnIndex)
@@ -332,12 +334,16 @@ Partial Friend NotInheritable Class ImportForm
 
                         With SourceFile
 
+                            Dim keepPos As Integer
                             For i = 1 To .NumVarsToImport
                                 ' Entries that point past the variables actually found are cleared
-                                ' and not counted.
+                                ' and not counted; the others are moved forward in order.
                                 If .ImportVar(i) > _varCount Then
                                     .NumVarsToImport = .NumVarsToImport - 1 'Reduce the number of variables to import
                                     .ImportVar(i) = Nothing
+                                Else
+                                    keepPos += 1
+                                    .ImportVar(keepPos) = .ImportVar(i)
                                 End If
                             Next i
 
