@@ -43,6 +43,7 @@ Partial Friend NotInheritable Class ImportForm
 						CellWriter.SetText(GetSpecialDataType(I), ImportModels.ChartColumnCodes.ConfigKey, I)
 						CellWriter.SetText(Trim(Me.Rows(I).Format), ImportModels.ChartColumnCodes.Labels, I)
 					Next I
+					AppContext.ActiveDocument.GetGridForm().GetSpread().ResumeLayout()
 					AppContext.ActiveDocument.GetGridForm().GetSpread().SuspendLayout()
 					Select Case SourceFile.Type
 						Case DataTypes._FileList.ASCII_Fixed
@@ -106,6 +107,7 @@ Exit_Renamed:
                     .GetCurrentSheet().Columns(ColIndex).Width = ColWidth
                     .GetOutputSheet().Columns(ColIndex).Width = .GetCurrentSheet().Columns(ColIndex).Width
                 Next ColIndex
+                .GetSpread().ResumeLayout()
 
             Catch ex As Exception
                 ' On failure, all sizes go back to defaults, so no partial sizing is left.
