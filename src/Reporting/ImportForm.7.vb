@@ -116,6 +116,7 @@ Partial Friend NotInheritable Class ImportForm
                     AppContext.ActiveDocument.GetDocument().EnsureRows(_encodingHelper.NumRows, 1000)
 
                     FileApi.OpenDataFile(_encodingHelper)
+                    FileIsOpen = 1
 
                     VarInfoArray = New FileApi.NDBVarInfoType(_encodingHelper.NumVars) {}
 
@@ -148,6 +149,7 @@ Partial Friend NotInheritable Class ImportForm
                     Next I
 
                     FileApi.CloseDataFile(_encodingHelper, 2)
+                    FileIsOpen = 0
 
                     bln = True
                     CellWriter.DatasheetDisplayed(bln)
@@ -227,6 +229,7 @@ Partial Friend NotInheritable Class ImportForm
                     _encodingHelper.BlockLength = _encodingHelper.NumVars * _encodingHelper.BlockSize
 
                     FileApi.OpenDataFile(_encodingHelper)
+                    FileIsOpen = 1
 
                     _varCount = _encodingHelper.NumVars
                     ReDim Rows(_varCount)
@@ -245,6 +248,7 @@ Partial Friend NotInheritable Class ImportForm
                     Next I
 
                     FileApi.CloseDataFile(_encodingHelper, 2)
+                    FileIsOpen = 0
 
                     _encodingHelper.FirstColumnDisplayed = 1
                     _encodingHelper.FirstRowDisplayed = 1
@@ -259,6 +263,10 @@ Partial Friend NotInheritable Class ImportForm
             ' HasError. The wait cursor set above is cleared here.
             System.Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
             HasError = True
+            If (FileIsOpen = 1) Then
+                FileIsOpen = 0
+                FileApi.CloseDataFile(_encodingHelper, 2)
+            End If
         End Try
 
     End Sub
