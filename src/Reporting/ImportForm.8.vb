@@ -77,7 +77,9 @@ Namespace Reporting
                     AppContext.ActiveDocument.GetDocument().MarkTransforms(False, False)
                     sUpper = UCase(tVar.Transform)
                     If Strings.Left(sUpper, 6) = StringTable.GetString(477006) Then
+                        sNewTransform = ""
                         BuildRangeSpec(tVar.Transform, sNewTransform)
+                        If sNewTransform <> "" Then
                         CellWriter.WriteVarInfo(sNewTransform, ImportModels.ChartColumnCodes.Type2, nVarNo)
                         ' ExtraNote collects the numbers of rewritten variables. For variables 2
                         ' and 5 it becomes "2", then "2", separator 191313, "5".
@@ -85,6 +87,7 @@ Namespace Reporting
                             ExtraNote = CStr(nVarNo)
                         Else
                             ExtraNote = ExtraNote & StringTable.GetString(191313) & CStr(nVarNo)
+                        End If
                         End If
                     End If
                 End If
@@ -186,6 +189,9 @@ Namespace Reporting
                 ' Rows with an empty value write no pair. Numeric text is written bare and other
                 ' text is quoted. An empty label is replaced by string 428162.
                 If ranges(nRow).ValueText <> "" Then
+                    If bHasRows Then
+                        sResult = sResult & DataTypes.InteractionSymbol & StringTable.GetString(50054)
+                    End If
                     bHasRows = True
                     If IsNumeric(ranges(nRow).ValueText) Then
                         sResult = sResult & ranges(nRow).ValueText
@@ -202,9 +208,6 @@ Namespace Reporting
                     Else
                         sResult = sResult & StringTable.GetString(428162)
                     End If
-                End If
-                If nRow < nRows Then
-                    sResult = sResult & DataTypes.InteractionSymbol & StringTable.GetString(50054)
                 End If
             Next nRow
 
