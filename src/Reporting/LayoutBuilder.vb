@@ -382,7 +382,7 @@ Module LayoutBuilder
 						BoxLeft1 = dlg.FirstColumn
 						VariableNames(341) = dlg.BuildButton(_ButtonType.Combo_4, StringTable.GetString(732140), StringTable.GetString(101048), 1471, 1704, 0, BoxLeft1, 180, "", 0, 0, 0)
 						dlg.EndScan()
-						VariableNames(369) = dlg.BuildButton(_ButtonType.Combo_4, StringTable.GetString(732140), StringTable.GetString(732199), 1472, 1702, 0, 0, 180, "", 0, 0, 0)
+						VariableNames(369) = dlg.BuildButton(_ButtonType.Combo_4, StringTable.GetString(732140), StringTable.GetString(732199), 1472, 1702, 0, BoxLeft1, 180, "", 0, 0, 0)
 						dlg.BeginScan()
 						dlg.SaveLevel()
 						VariableNames(342) = dlg.BuildSubHeadingPanel(StringTable.GetString(730950), 290, 0, 0, 0)
