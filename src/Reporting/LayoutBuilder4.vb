@@ -75,12 +75,12 @@ Friend NotInheritable Class LayoutBuilder4
 		FormatDec0 = ValueFormatter.BuildFormat(0, CellFormat)
 		FormatDec6 = ValueFormatter.BuildFormat(6, CellFormat)
 
-		' Sheet cells 2 and 3 map crosswise: cell 3 feeds Count12 and cell 2 feeds Count21. Abs
-		' turns a negative entry into its magnitude.
-		Stats.Count11 = Math.Abs(MathHelper.ReadDouble(SheetCells(1).ParagraphValues(0)))
-		Stats.Count12 = Math.Abs(MathHelper.ReadDouble(SheetCells(3).ParagraphValues(0)))
-		Stats.Count21 = Math.Abs(MathHelper.ReadDouble(SheetCells(2).ParagraphValues(0)))
-		Stats.Count22 = Math.Abs(MathHelper.ReadDouble(SheetCells(4).ParagraphValues(0)))
+		' Sheet cells 2 and 3 map crosswise: cell 3 feeds Count12 and cell 2 feeds Count21. A
+		' negative entry keeps its sign so the check below can reject it.
+		Stats.Count11 = MathHelper.ReadDouble(SheetCells(1).ParagraphValues(0))
+		Stats.Count12 = MathHelper.ReadDouble(SheetCells(3).ParagraphValues(0))
+		Stats.Count21 = MathHelper.ReadDouble(SheetCells(2).ParagraphValues(0))
+		Stats.Count22 = MathHelper.ReadDouble(SheetCells(4).ParagraphValues(0))
 		' ComputeLinearFit reads the counts as Freq11 to Freq22.
 		Stats.Freq11 = Stats.Count11 : Stats.Freq12 = Stats.Count12 : Stats.Freq21 = Stats.Count21 : Stats.Freq22 = Stats.Count22
 

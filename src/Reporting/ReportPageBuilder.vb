@@ -75,16 +75,16 @@ Friend NotInheritable Class ReportPageBuilder
             .ProbFormat = ValueFormatter.GetFormat(OptionTable(11).ParagraphValues(0), DecimalPt)
             ' Option entries map to cells out of row order: entry 1 feeds Count11, entry 3 feeds
             ' Count12, entry 2 feeds Count21 and entry 4 feeds Count22. With entries 1 to 4 set to
-            ' 10, 20, 30 and 40, row 1 holds 10 and 30 and row 2 holds 20 and 40. Math.Abs turns a
-            ' negative entry into its positive count.
-            .Count11 = Math.Abs(MathHelper.ReadDouble(OptionTable(1).ParagraphValues(0)))
-            .Count12 = Math.Abs(MathHelper.ReadDouble(OptionTable(3).ParagraphValues(0)))
-            .Count21 = Math.Abs(MathHelper.ReadDouble(OptionTable(2).ParagraphValues(0)))
-            .Count22 = Math.Abs(MathHelper.ReadDouble(OptionTable(4).ParagraphValues(0)))
-            .Table.Count11 = Math.Abs(MathHelper.ReadDouble(OptionTable(1).ParagraphValues(0)))
-            .Table.Count12 = Math.Abs(MathHelper.ReadDouble(OptionTable(3).ParagraphValues(0)))
-            .Table.Count21 = Math.Abs(MathHelper.ReadDouble(OptionTable(2).ParagraphValues(0)))
-            .Table.Count22 = Math.Abs(MathHelper.ReadDouble(OptionTable(4).ParagraphValues(0)))
+            ' 10, 20, 30 and 40, row 1 holds 10 and 30 and row 2 holds 20 and 40. A negative entry
+            ' keeps its sign so the check below can reject it.
+            .Count11 = MathHelper.ReadDouble(OptionTable(1).ParagraphValues(0))
+            .Count12 = MathHelper.ReadDouble(OptionTable(3).ParagraphValues(0))
+            .Count21 = MathHelper.ReadDouble(OptionTable(2).ParagraphValues(0))
+            .Count22 = MathHelper.ReadDouble(OptionTable(4).ParagraphValues(0))
+            .Table.Count11 = MathHelper.ReadDouble(OptionTable(1).ParagraphValues(0))
+            .Table.Count12 = MathHelper.ReadDouble(OptionTable(3).ParagraphValues(0))
+            .Table.Count21 = MathHelper.ReadDouble(OptionTable(2).ParagraphValues(0))
+            .Table.Count22 = MathHelper.ReadDouble(OptionTable(4).ParagraphValues(0))
 
             If .Table.Count11 < 0 Or .Table.Count12 < 0 Or .Table.Count21 < 0 Or .Table.Count22 < 0 Then
                 ConditHtm = StringTable.GetString(1005604)
