@@ -296,7 +296,7 @@ Module LifeTableCalculator
                         ' Hazard rate 2q / (h (1 + p)). With h = 2, q = 0.167 and p = 0.833 it is
                         ' 0.333 / 2 / 1.833 = 0.091.
                         cells(groupIndex, timeIndex).AHat_R_.Value = 2.0 * cells(groupIndex, timeIndex).MHat / cells(groupIndex, timeIndex).HIJ / (1.0 + cells(groupIndex, timeIndex).STSHat)
-                        cells(groupIndex, timeIndex).SHat.SE = survival * cells(groupIndex, timeIndex).MHat / Math.Sqrt(cells(groupIndex, timeIndex).HIJ) * Math.Sqrt(Math.Abs(greenwoodSum + cells(groupIndex, timeIndex).STSHat / cells(groupIndex, timeIndex).LambdaHat / cells(groupIndex, timeIndex).MHat))
+                        cells(groupIndex, timeIndex).SHat.SE = survival * cells(groupIndex, timeIndex).MHat / cells(groupIndex, timeIndex).HIJ * Math.Sqrt(Math.Abs(greenwoodSum + cells(groupIndex, timeIndex).STSHat / cells(groupIndex, timeIndex).LambdaHat / cells(groupIndex, timeIndex).MHat))
                         cells(groupIndex, timeIndex).AHat_R_.SE = Math.Sqrt(Math.Abs(cells(groupIndex, timeIndex).LambdaHat * cells(groupIndex, timeIndex).MHat))
                         If (cells(groupIndex, timeIndex).AHat_R_.SE > 0.0) Then
                             cells(groupIndex, timeIndex).AHat_R_.SE = cells(groupIndex, timeIndex).AHat_R_.Value / cells(groupIndex, timeIndex).AHat_R_.SE * Math.Sqrt(Math.Abs(1.0 - (cells(groupIndex, timeIndex).AHat_R_.Value * cells(groupIndex, timeIndex).HIJ / 2.0) ^ 2.0))
