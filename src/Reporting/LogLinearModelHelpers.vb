@@ -455,7 +455,7 @@ Module LogLinearModelHelpers
                     If xIndex = 1 And data.Model.Intercept = 1 Then
                         labels(groupNum) = betaText
                     ElseIf Len(labels(groupNum)) = 0 Then
-                        labels(groupNum) = absText & StringTable.GetString(1082591) & label
+                        labels(groupNum) = betaText & StringTable.GetString(1082591) & label
                     Else
                         If subModel.Beta(groupNum, xIndex) >= 0 Then
                             labels(groupNum) = labels(groupNum) & StringTable.GetString(339469)
@@ -1436,7 +1436,7 @@ Module LogLinearModelHelpers
                 Else
                     ' Once QSeparation is set, the pass after it stops iterating. Continue Do
                     ' jumps back to the classification block, then exits.
-                    If computeHessian = 0 Then
+                    If computeHessian = 1 Then
                         numInversions = numInversions + 1
                         InvertCholeskyFactor(hessian, subModel.NumBs, hessian, work, nullity, inverseError)
                     End If
