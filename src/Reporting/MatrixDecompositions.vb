@@ -320,16 +320,18 @@ Namespace Reporting
             For i = 1 To b.NVars
                 ' Each row is scaled to unit length before rotating, and its squared length is
                 ' kept in communality so it can be restored afterwards. A row with all-zero
-                ' loadings gives norm 0 and a division by zero.
+                ' loadings gives norm 0 and is left unscaled.
                 rowSum = 0
                 For j = 1 To b.NumFactors
                     rowSum = rowSum + loadings(i, j) * loadings(i, j)
                 Next j
                 communality(i) = rowSum
                 norm = Sqrt(rowSum)
-                For j = 1 To b.NumFactors
-                    loadings(i, j) = loadings(i, j) / norm
-                Next j
+                If norm > 0 Then
+                    For j = 1 To b.NumFactors
+                        loadings(i, j) = loadings(i, j) / norm
+                    Next j
+                End If
             Next i
 
             Do
@@ -727,8 +729,8 @@ Namespace Reporting
                     For k = 1 To b.NumFactors
                         sum = sum + loadings(i, k) * loadings(j, k)
                     Next k
-                    crossProducts(i, j) = sum
-                    crossProducts(j, i) = sum
+                    reproduced(i, j) = sum
+                    reproduced(j, i) = sum
                 Next j
             Next i
 
@@ -1316,7 +1318,7 @@ Namespace Reporting
                         End If
                     Next i
                     ' Covers the case where no eigenvalue fell below the criterion.
-                    If eigenvalues(b.NVars) > b.FactorCriterion Then
+                    If eigenvalues(b.NVars) >= b.FactorCriterion Then
                         b.NumFactors = b.NVars
                     End If
                     If b.NumFactors = 0 Then
