@@ -363,6 +363,7 @@ Module MatrixInversion
 				threshold = tolerance * source(pivot, pivot)
 			End If
 			If pivotValue > threshold Then
+				determinant = determinant * pivotValue
 				' Setting the diagonal to 1 before the row is divided leaves 1/pivotValue there; a
 				' pivot of 4 leaves 0.25.
 				result(pivot, pivot) = 1.0#
@@ -437,7 +438,7 @@ Module MatrixInversion
 			Next col
 		Next row
 		determinant = 1.0#
-		For pivotRow = 1 To size - 1
+		For pivotRow = 1 To size
 			pivotCol = pivotRow
 			maxValue = Math.Abs(work(pivotRow, pivotCol))
 			maxRow = pivotRow
@@ -525,7 +526,7 @@ Module MatrixInversion
 		Next pivotRow
 		inverse = New Double(size, width) {}
 		For row = 1 To size
-			target = order(row)
+			target = row
 			For col = 1 To size
 				inverse(target, col) = work(row, col + size)
 			Next col
@@ -906,7 +907,7 @@ Module MatrixInversion
 					Next k
 					f = u(index, index)
 					g = Math.Sqrt(s)
-					g = -Math.Sign(f) * g
+					If f >= 0.0# Then g = -g
 					h = f * g - s
 					u(index, index) = f - g
 					For inner = nextIndex To colCount
@@ -939,7 +940,7 @@ Module MatrixInversion
 					Next k
 					f = u(index, nextIndex)
 					g = Math.Sqrt(s)
-					g = -Math.Sign(f) * g
+					If f >= 0.0# Then g = -g
 					h = f * g - s
 					u(index, nextIndex) = f - g
 					For k = nextIndex To colCount
@@ -1042,6 +1043,7 @@ Module MatrixInversion
 					s = 1.0#
 					For index = nextIndex To k
 						f = s * rv1(index)
+						rv1(index) = c * rv1(index)
 						If Math.Abs(f) + norm <> norm Then
 							g = w(index)
 							h = Math.Sqrt(f * f + g * g)
@@ -1055,6 +1057,8 @@ Module MatrixInversion
 								u(inner, previous) = yValue * c + zValue * s
 								u(inner, index) = -(yValue * s) + zValue * c
 							Next inner
+						Else
+							Exit For
 						End If
 					Next index
 				End If
