@@ -341,6 +341,7 @@ Namespace Reporting
             ReDim work(lastRow, lastCol)
 
             g = ReportSettings.EditorHost.CreateGraphics()
+            Try
             boldFont = New Font(ReportSettings.DefaultFonts.Font.FontName, ReportSettings.DefaultFonts.Font.Size, FontStyle.Bold)
             regularFont = New Font(ReportSettings.DefaultFonts.Font.FontName, ReportSettings.DefaultFonts.Font.Size, FontStyle.Regular)
 
@@ -380,6 +381,7 @@ Namespace Reporting
             For col3 = 0 To lastCol
                 For row4 = 0 To lastRow
                     If Not (work(row4, col3) Is Nothing) Then
+                        width = 0
                         If ((row4 = 0) Or (row4 = 1)) And (col3 = 0) Then
                             If Not skipHeaders Then
                                 If boldCorner Then
@@ -418,7 +420,11 @@ Namespace Reporting
                 widths(col3) = ProgressReporter.RoundValue(ProgressReporter.ScaleWidth(CInt(widths(col3))))
             Next col3
 
-            g.Dispose()
+            Finally
+                g.Dispose()
+                If boldFont IsNot Nothing Then boldFont.Dispose()
+                If regularFont IsNot Nothing Then regularFont.Dispose()
+            End Try
             ReDim work(0, 0)
 
         End Sub
@@ -745,7 +751,7 @@ Restart:
             Dim result As String = text
             'Replace the last space before each line width with a line break.
             limit = lineWidth
-            Do While result.Length >= limit
+            Do While result.Length > limit
                 For pos = limit To 1 Step -1
                     character = CStr(result.Chars(CInt(pos)))
                     If character = StringTable.GetString(50054) Then
@@ -755,6 +761,7 @@ Restart:
                         Exit For
                     End If
                 Next pos
+                If pos < 1 Then limit = limit + lineWidth
             Loop
             Return result
         End Function
@@ -2141,7 +2148,7 @@ Restart:
                                 h += a(row, k) * a(row, k)
                             Next k
                             f = a(row, prev)
-                            sgn = Math.Sign(gValue)
+                            sgn = Math.Sign(f)
                             If sgn = 0 Then sgn = 1
                             gValue = -Math.Sqrt(h) * sgn
                             offDiag(row) = scale * gValue
@@ -2381,6 +2388,7 @@ Restart:
                 copy.PrintedTitle = PrintedTitle
                 copy.RowsPerCell = RowsPerCell
                 copy.SectionTitle = SectionTitle
+                copy.SectionTreeTitleAdd = SectionTreeTitleAdd
                 copy.SkipBlankLineAfterTitle = SkipBlankLineAfterTitle
                 copy.SkipTotal = SkipTotal
                 copy.SkipRowTotal = SkipRowTotal
