@@ -175,6 +175,7 @@ Module MenuSetup
         i = CType(d, RENLEVO1.DropDownButtonOrange).SelectedIndex
         ' The dropdown's SelectedIndex maps one to one onto RecentList.Items. Both must keep the
         ' same order.
+        If i = -1 Then Exit Sub
         AppContext.ActiveDocument.GridWindow.RecentList.Items(i).PerformClick()
     End Sub
 
@@ -346,6 +347,7 @@ Module MenuSetup
                     Call HandleMacroMenuItem(d, e)
             End Select
         Catch f As Exception
+            Call MsgBox(f.Message, MsgBoxStyle.OkOnly)
             Exit Sub
         End Try
     End Sub
@@ -456,7 +458,8 @@ Module MenuSetup
             End Select
 
         Catch f As Exception
-            ' As in the Tools handler, any failure here ends the click silently.
+            ' As in the Tools handler, any failure here ends the click with a message box.
+            Call MsgBox(f.Message, MsgBoxStyle.OkOnly)
             Exit Sub
         End Try
 
