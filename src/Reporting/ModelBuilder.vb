@@ -450,7 +450,7 @@ Module ModelBuilder
 
         CellWriter.PrepareCategories(model.Vars(model.YPos))
         For catIndex = 1 To model.NumCXVars
-            CellWriter.PrepareCategories(model.Vars(catIndex + model.NumNXVars + model.Intercept))
+            CellWriter.PrepareCategories(model.Vars(catIndex + model.NumNXVars))
         Next catIndex
 
         ' VLab(0) holds the same fixed label that terms without variables get in SetupAxisLabels.
