@@ -101,10 +101,9 @@ Namespace Reporting
                     Case 4
                         .EstType = 4
                 End Select
-                ' CDbl on a string parses with the current culture, unlike the
-                ' MathHelper.ReadDouble calls around it.
+                ' The tolerance is parsed with MathHelper.ReadDouble, like the calls around it.
                 Dim TolStr As String = CStr(cells(201).Values(0))
-                .Tolerance = CDbl(TolStr)
+                .Tolerance = MathHelper.ReadDouble(cells(201).Values(0))
                 .PJ.MaxIts = CInt(MathHelper.ReadDouble(cells(49).Values(0)))
                 .AModel.MaxIter = CInt(MathHelper.ReadDouble(cells(200).Values(0)))
                 .AModel.TolStr = MathHelper.ReadDouble(cells(198).Values(0))
@@ -116,7 +115,7 @@ Namespace Reporting
                     .MinCount = 1
                     .Iter = CInt(MathHelper.ReadDouble(cells(46).Values(0)))
                     .MaxIter = 100
-                    .Tolerance = CInt(MathHelper.ReadDouble(cells(200).Values(0)))
+                    .Tolerance = data.Tolerance
                     .TolStr = MathHelper.ReadDouble(cells(198).Values(0))
                     .HarmIter = CInt(MathHelper.ReadDouble(cells(45).Values(0)))
                     .HalvingLimit = MathHelper.ReadDouble(cells(47).Values(0))

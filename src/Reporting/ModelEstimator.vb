@@ -309,8 +309,8 @@ Namespace Reporting
             End Select
 
             StdErrText = CStr(Parms(201).Opts(0))
-            ' CDbl follows the current culture and throws if the text is not numeric.
-            PoolBase.StdErrStart = CDbl(StdErrText)
+            ' The text is parsed with MathHelper.ReadDouble, like the calls around it.
+            PoolBase.StdErrStart = MathHelper.ReadDouble(StdErrText)
 
             '**********************limits options**********************
             PoolBase.PJ.MaxIts = CInt(MathHelper.ReadDouble(Parms(49).Opts(0)))       ' Maximum Iterations
