@@ -327,7 +327,7 @@ Namespace Reporting
             PoolBase.PJFin.MaxSteps = 100
             PoolBase.PJFin.MaxCycles = CInt(MathHelper.ReadDouble(Parms(200).Opts(0)))
             PoolBase.PJFin.[Stop] = MathHelper.ReadDouble(Parms(198).Opts(0))
-            PoolBase.PJFin.GradTol = CInt(MathHelper.ReadDouble(Parms(45).Opts(0)))     'Final Gradient Tolerance
+            PoolBase.PJFin.GradTol = MathHelper.ReadDouble(Parms(45).Opts(0))     'Final Gradient Tolerance
             PoolBase.PJFin.HessTol = MathHelper.ReadDouble(Parms(47).Opts(0))
             PoolBase.PJFin.MaxHits = MathHelper.ReadDouble(Parms(48).Opts(0))           'Max Hits
 
