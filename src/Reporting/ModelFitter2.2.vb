@@ -358,10 +358,10 @@ Partial Friend NotInheritable Class ModelFitter2
             Dim row As Integer
             confidenceCount = 0
             For row = 1 To FitParameters.FPT.NumObs
-                ' This uses the same row filter as the estimate plot, so both plots keep the same
-                ' rows. The plotted pair, however, is YObserved against YValues.
+                ' This uses the estimate plot's row filter and also skips rows where a value of the
+                ' plotted pair is missing. The plotted pair, however, is YObserved against YValues.
                 If HessianDiag(row) <> -1.7E+308 Then
-                    If XValues(row) <> -1.7E+308 Then
+                    If XValues(row) <> -1.7E+308 AndAlso YObserved(row) <> -1.7E+308 AndAlso YValues(row) <> -1.7E+308 Then
                         confidenceCount = confidenceCount + 1
                         confidencePoints(confidenceCount).X = YObserved(row)
                         confidencePoints(confidenceCount).Y = YValues(row)
