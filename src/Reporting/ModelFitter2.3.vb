@@ -68,7 +68,7 @@ Partial Friend NotInheritable Class ModelFitter2
             FitParameters.FPT.Model = ModelText
         ElseIf ModelText = "" Then
             FitParameters.FPT.Mdl = "2 X" & " (" & SecondaryTermText & ")"
-            FitParameters.FPT.Model = "X X" & " (" & SecondaryTermText & ")"
+            FitParameters.FPT.Model = "2 X" & " (" & SecondaryTermText & ")"
         Else
             FitParameters.FPT.Mdl = "(" & ModelText & ") + 2 X" & " (" & SecondaryTermText & ")"
             FitParameters.FPT.Model = "(" & ModelText & ") + 2 X" & " (" & SecondaryTermText & ")"
