@@ -184,6 +184,8 @@ Partial Friend NotInheritable Class CurveFitter2
     ''' </summary>
     Private Sub ComputeStandardError()
         If FitType.FPT.NumParms > 0 Then
+            UpdatePrediction()
+            LowerCI = Alpha2
             For ResidualCount = 1 To FitType.FPT.NumParms
                 FitType.FPT.Gradient(ResidualCount) = 0.0
                 ' Parameters with FixedBound 0 keep a zero gradient.

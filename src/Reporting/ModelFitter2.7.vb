@@ -159,10 +159,6 @@ NotInheritable Partial Friend Class ModelFitter2
 
 			ValueAccum = CurveFitRoutines.TransformValue(FitParameters.FPT.XTransNo, YObserved(ConfigFlag))
 
-			If TermIndex <> 0 Then
-				TotalBoundary = CurveFitRoutines.CorrectBias(FitParameters.FPT.YTransNo, TotalBoundary, FitParameters.FPT.Sgm2, FitParameters.FPT.LogSgm2)
-			End If
-
 			If TotalBoundary <> -1.7E+308 Then
 
 				' The half-width is TV times the forecast standard error. E.g. TV 2 and 0.5 give
@@ -174,6 +170,7 @@ NotInheritable Partial Friend Class ModelFitter2
 				LambdaInit = CurveFitRoutines.Untransform(FitParameters.FPT.YTransNo, LambdaInit)
 				ErrorAdjust = CurveFitRoutines.Untransform(FitParameters.FPT.YTransNo, ErrorAdjust)
 				If TermIndex <> 0 Then
+					TotalBoundary = CurveFitRoutines.CorrectBias(FitParameters.FPT.YTransNo, TotalBoundary, FitParameters.FPT.Sgm2, FitParameters.FPT.LogSgm2)
 					LambdaInit = CurveFitRoutines.CorrectBias(FitParameters.FPT.YTransNo, LambdaInit, FitParameters.FPT.Sgm2, FitParameters.FPT.LogSgm2)
 					ErrorAdjust = CurveFitRoutines.CorrectBias(FitParameters.FPT.YTransNo, ErrorAdjust, FitParameters.FPT.Sgm2, FitParameters.FPT.LogSgm2)
 				End If
@@ -216,6 +213,8 @@ NotInheritable Partial Friend Class ModelFitter2
 			Exit Sub
 		End If
 		
+		EnsureEvaluated()
+		MeanY = TotalBoundary
 		For SpareIndex = 1 To FitParameters.FPT.NumParms
 			FitParameters.FPT.Gradient(SpareIndex) = 0.0#
 			' Parameters whose FixedBound is zero keep a zero gradient, so they add nothing to the

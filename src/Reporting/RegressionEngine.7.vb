@@ -114,7 +114,6 @@ Partial Friend NotInheritable Class RegressionEngine
         ' unperturbed prediction is restored from Omega.
         Psi = Omega
 
-        If RowCount <> 0 Then Psi = CurveFitRoutines.Specific_Test(PlotParms.YTransNo, Psi, PlotParms.Sgm2, PlotParms.LogSgm2)
         If Psi <> -1.7E+308 Then
             ' Limits are Psi plus or minus TV times the standard error, taken before transforming
             ' to the reported scale.
@@ -126,6 +125,7 @@ Partial Friend NotInheritable Class RegressionEngine
             Limit = CurveFitRoutines.Transform(PlotParms.YTransNo, Limit)
             Bias = CurveFitRoutines.Transform(PlotParms.YTransNo, Bias)
             If RowCount <> 0 Then
+                Kappa = CurveFitRoutines.Specific_Test(PlotParms.YTransNo, Kappa, PlotParms.Sgm2, PlotParms.LogSgm2)
                 Limit = CurveFitRoutines.Specific_Test(PlotParms.YTransNo, Limit, PlotParms.Sgm2, PlotParms.LogSgm2)
                 Bias = CurveFitRoutines.Specific_Test(PlotParms.YTransNo, Bias, PlotParms.Sgm2, PlotParms.LogSgm2)
             End If
@@ -146,6 +146,8 @@ Partial Friend NotInheritable Class RegressionEngine
 
     Private Sub ComputeStandardError()
         If PlotParms.NumParms > 0 Then
+            ComputeRatio()
+            Omega = Psi
             For Mode = 1 To PlotParms.NumParms
                 Gradient(Mode) = 0
                 If ParmStatus(Mode) <> 0 Then
