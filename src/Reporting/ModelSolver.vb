@@ -535,6 +535,7 @@ Err2:
 		Private Sub ComputeFit()
 
 			Me._sse = 0
+			Me._sst = 0
 			ReDim Me._x(Me._numVars)
 			Me._sum = 0
 			Me._sumSquares = 0
@@ -620,9 +621,11 @@ Err2:
 			For Me._obs = 1 To Me._numObs
 				If (Me._obs Mod 50) = 0 Then ProgressReporter.DoEvents2()
 
+				Me._xMissing = 0
 				For Me._v = 1 To Me._numVars
 					If Me._varNos(Me._v) > 0 Then
 						Me._x(Me._v) = CurveFitRoutines.TransformValue(Me._powers(Me._v), Me._data(Me._v, Me._obs))
+						If Me._x(Me._v) = -1.7E+308 Then Me._xMissing = 1
 					End If
 				Next
 
@@ -645,9 +648,9 @@ Err2:
 				Next
 				Me._row(Me._coefCount) = Me._x(Me._numVars)
 
-				' Only the transformed response is tested for the -1.7E+308 marker. Rows that fail
+				' Every transformed variable is tested for the -1.7E+308 marker. Rows that fail
 				' add nothing to the means or cross products.
-				If Me._row(Me._coefCount) <> -1.7E+308 Then
+				If Me._xMissing = 0 And Me._row(Me._coefCount) <> -1.7E+308 Then
 					Me._validRows = Me._validRows + 1
 					Me._rowCountD += 1
 					' Welford-style one-pass update of the means and centered cross-product sums.
