@@ -354,7 +354,7 @@ Module ModelUtilities
         End If
         Call CellWriter.GetForceType(Mdl.Vars(Mdl.YPos))
         For j = 1 To Mdl.NumCXVars
-            Call CellWriter.GetForceType(Mdl.Vars(j + Mdl.NumNXVars + Mdl.Intercept))
+            Call CellWriter.GetForceType(Mdl.Vars(j + Mdl.NumNXVars))
         Next j
         ReDim Mdl.VLab(Mdl.NumVars)
         Mdl.VLab(0) = StringTable.GetString(387269)
