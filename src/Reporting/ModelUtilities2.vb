@@ -355,7 +355,7 @@ Module ModelUtilities2
 				End If
 			Next k
 			ReDim .NameVars(model.NumXs)
-			ReDim .NameLevels(model.NumXs)
+			ReDim .NameLevels(model.NumXVars)
 			For k = 1 To model.df(termIndex).NumVars
 				varId = model.df(termIndex).VarId(k)
 				.NameVars(k) = model.VLab(varId)
