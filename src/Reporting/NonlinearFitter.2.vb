@@ -173,7 +173,7 @@ Namespace Reporting
                     UpperBoundValues(SpareCounter14) = MathHelper.ParseDouble(SpareStrings(3))
                     ' Upper must be strictly above lower. The start value may equal either bound.
                     If UpperBoundValues(SpareCounter14) <= LowerBoundValues(SpareCounter14) Then
-                        ErrorMessage = ReportSettings.MessageTexts(582) & RawTokens(SpareCounter12) & StringTable.GetString(36888)
+                        ErrorMessage = ReportSettings.MessageTexts(582) & SpareText07 & StringTable.GetString(36888)
                         GoTo L3
                     End If
                     If CurrentEstimates(SpareCounter14) < LowerBoundValues(SpareCounter14) Or CurrentEstimates(SpareCounter14) > UpperBoundValues(SpareCounter14) Then
