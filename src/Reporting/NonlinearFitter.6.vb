@@ -189,6 +189,7 @@ Partial Friend NotInheritable Class NonlinearFitter
                         ' parameter within its bounds. For example, lower 0, previous 0.5 and
                         ' direction -1 give 0.5.
                         For ColumnIndex = 1 To ParameterCount
+                            StepCandidate = InitialStep
                             If (StepDirection(ColumnIndex) < 0.0#) Then
                                 StepCandidate = (LowerBoundValues(ColumnIndex) - PreviousEstimates(ColumnIndex)) / StepDirection(ColumnIndex)
                             ElseIf (StepDirection(ColumnIndex) > 0.0#) Then
