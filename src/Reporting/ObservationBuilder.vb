@@ -25,7 +25,7 @@ Module ObservationBuilder
             Else
                 numValue = cellValue
             End If
-            textValue = Trim(rowValues(varNo))
+            textValue = UCase(Trim(rowValues(varNo)))
             '        Loop over all the possible values and try to find a match.
             matched = 0
             For valueIndex = 1 To conditions(condIndex).NumValues
@@ -75,7 +75,7 @@ Module ObservationBuilder
             Else
                 numValue = cellValue
             End If
-            textValue = Trim(rowValues(varNo))
+            textValue = UCase(Trim(rowValues(varNo)))
             '        Loop over all the possible values and try to find a match.
             matched = 0
             For valueIndex = 1 To conditions(condIndex).NumValues
