@@ -168,7 +168,7 @@ L_87:
                     If (Ptail > PMax) Then
                         klo = 1
                         Tmp = Xcur
-                        Ptail = Ptail
+                        PMax = Ptail
                         P2.Ratio = Xcur
                         P2.RSum = PMax
                     End If
