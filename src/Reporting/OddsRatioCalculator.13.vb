@@ -38,8 +38,8 @@ Partial Module OddsRatioCalculator
         StdErr = Sqrt((1 / X1) + (1 / N1) + (1 / X2) + (1 / N2))
         LimitsType.Upper = Exp(LogRatio + (Confidence * StdErr))
         LimitsType.Lower = Exp(LogRatio - (Confidence * StdErr))
-        MeanLimitsType.Upper = MeanLimitsType.Upper
-        MeanLimitsType.Lower = MeanLimitsType.Lower
+        MeanLimitsType.Upper = LimitsType.Upper
+        MeanLimitsType.Lower = LimitsType.Lower
         LimitsType.Value = Ratio
         MeanLimitsType.Value = Ratio
 
