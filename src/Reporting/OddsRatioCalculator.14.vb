@@ -68,7 +68,7 @@ Partial Module OddsRatioCalculator
         d.TLB_Sampling_Distribution = d.TLB_Odds_Group1 / d.TLB_Odds_Group2
         d.TLB_ln_Sampling_Distribution = Math.Log(d.TLB_Sampling_Distribution)
         d.TLB_SE_ln_Proportion_Ratio = Math.Sqrt(1 / cellA + 1 / cellB + 1 / cellC + 1 / cellD)
-        d.TLB_Z_Value = d.TLB_Sampling_Distribution * d.TLB_SE_ln_Proportion_Ratio
+        d.TLB_Z_Value = d.TLB_ln_Sampling_Distribution / d.TLB_SE_ln_Proportion_Ratio
         d.TLB_Upper_Limit_ln_Proportion_Ratio = d.TLB_ln_Sampling_Distribution + norm * d.TLB_SE_ln_Proportion_Ratio
         d.TLB_Lower_Limit_ln_Proportion_Ratio = d.TLB_ln_Sampling_Distribution - norm * d.TLB_SE_ln_Proportion_Ratio
         d.TLB_Upper_Limit_Proportion_Ratio = System.Math.Exp(d.TLB_Upper_Limit_ln_Proportion_Ratio)
@@ -248,6 +248,7 @@ Partial Module OddsRatioCalculator
 
         d.TLB_Upper_Limit_Proportion_Ratio = terms.OddsRatio
         If terms.OddsRatio <> 1 Then
+            ProportionStatistics.SolveQuadraticTerms(terms)
             If terms.Fitted21 > 0 And terms.Row1Total > 0 Then
                 d.Risk_Ratio_Upper = terms.Fitted11 * terms.Row2Total / (terms.Fitted21 * terms.Row1Total)
             End If
