@@ -56,6 +56,9 @@ Partial Module OddsRatioCalculator
         parameters(5) = test.UpBound
         parameters(6) = 0
         BrentSolver.BracketRoot(12, -10, 10, 1, bracketLow, bracketHigh, parameters, maxIterations)
+        If (bracketLow = bracketHigh) Then
+            bracketLow = -10
+        End If
         zUpper = BrentSolver.FindRoot(12, 0, bracketLow, bracketHigh, tolerance, parameters, maxIterations)
         If zUpper <> -1.7E+308 Then
             test.PValue2 = NormalDistribution.NormalCdf(zUpper)
