@@ -608,15 +608,16 @@ Partial Module OddsRatioCalculator
                 Title = StringTable.GetString(1205310)
                 AppendResultRow(Title, 83, 2, UD, RS)
             Case 128
+                WriteSection(2, 14, UD, LPB, RS)
                 Title = StringTable.GetString(1205345)
                 AppendResultRow(Title, 84, 2, UD, RS)
             Case 129
-                WriteSection(2, 8, UD, LPB, RS)
+                WriteSection(2, 14, UD, LPB, RS)
                 Title = StringTable.GetString(1205662)
                 AppendResultRow(Title, 93, 2, UD, RS)
                 WriteCountHeader(UD, RS)
             Case 130
-                WriteSection(2, 8, UD, LPB, RS)
+                WriteSection(2, 14, UD, LPB, RS)
                 Title = StringTable.GetString(1205697)
                 AppendResultRow(Title, 94, 2, UD, RS)
                 WriteCountHeader(UD, RS)
