@@ -35,7 +35,7 @@ Module Optimizer
                 ' Redrawn until it lies inside the bounds; the offset is SearchSpread times the
                 ' width of the range.
                 newPoint = parameters.Points(1) + _
-                    (RandomSource.NextRandom() - 1.0) * _
+                    (2.0 * RandomSource.NextRandom() - 1.0) * _
                     parameters.SearchSpread * (parameters.UpperBound - parameters.LowerBound)
             Loop While newPoint < parameters.LowerBound Or newPoint > parameters.UpperBound
 
@@ -81,7 +81,6 @@ Module Optimizer
                 Loop While candidate < parameters.LowerBound Or candidate > parameters.UpperBound
 
                 If candidate >= parameters.LowerBound And candidate <= parameters.UpperBound Then
-                    parameters.Points(pointIndex) = candidate
                     HypothesisCalculator.EvaluateTableTail(candidate, spec, candidateFitness, tailValue)
                 End If
                 If candidateFitness > parameters.Fitness(pointIndex) Then
@@ -355,7 +354,7 @@ Module Optimizer
                             population(coordinate, secondChild) = population(coordinate, father) - weight * (population(coordinate, father) - population(coordinate, mother))
                         Next coordinate
                     Case 3
-                        firstWeight = Math.Abs(fitness(mother))
+                        firstWeight = Math.Abs(fitness(father))
                         secondWeight = Math.Abs(fitness(mother))
                         weight = firstWeight / (firstWeight + secondWeight)
                         For coordinate = 1 To dimensions
