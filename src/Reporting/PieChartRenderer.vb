@@ -1320,6 +1320,7 @@ Module PieChartRenderer
                         Graph.DrawEllipse(Pn, f)
                     End Using
                 End If
+                Br.Dispose()
 
             Case Enums._GeomType.Star
 
@@ -1623,7 +1624,7 @@ Module PieChartRenderer
                 PlotWriter2.SubstituteLabel(Chart.Legend.Label, PieIn.SPL)
                 PlotWriter2.SubstituteLabel(Chart.Legend.Label2, PieIn.SPL)
 
-                If Worker.CancellationPending Then Return
+                If Worker.CancellationPending Then GoTo RestoreSubstitutedLabels
 
                 PlotWriter2.ComputeAxisFormat(Chart.Axis(0))
                 PlotWriter2.ComputeAxisFormat(Chart.Axis(1))
@@ -1659,8 +1660,8 @@ Module PieChartRenderer
                 LegendDrawer.BuildLabelsPercents(Data, 1, Chart, Graph)
 
                 ReDim Chart.LegendLabelsOut.Entry(Chart.LegendLabelsOut.NumEntries + 10)
-                ReDim Chart.LegendLabelsOut.Entry(Chart.LegendLabelsValues.NumEntries + 10)
-                ReDim Chart.LegendLabelsOut.Entry(Chart.LegendLabelsPercents.NumEntries + 10)
+                ReDim Chart.LegendLabelsValues.Entry(Chart.LegendLabelsValues.NumEntries + 10)
+                ReDim Chart.LegendLabelsPercents.Entry(Chart.LegendLabelsPercents.NumEntries + 10)
 
                 LegendDrawer.BuildLabelsOut(Data, 2, Chart, Graph)
                 LegendDrawer.BuildLabelsValues(Data, 2, Chart, Graph)
@@ -1668,7 +1669,7 @@ Module PieChartRenderer
 
                 LegendDrawer.AdjustForLegend(Chart.PD.DataWidth, Chart.PD.DataHeight, Chart.Legend)
 
-                If Worker.CancellationPending Then Return
+                If Worker.CancellationPending Then GoTo RestoreSubstitutedLabels
 
                 PlotMath.ComputeLayout(Chart, Graph)
 
@@ -1709,7 +1710,7 @@ Module PieChartRenderer
                 Chart.Axis(1).Intercept = Chart.Meta.Intercept(Chart.Meta.iY)
                 Chart.Axis(1).Slope = Chart.Meta.Slope(Chart.Meta.iY)
 
-                If Worker.CancellationPending Then Return
+                If Worker.CancellationPending Then GoTo RestoreSubstitutedLabels
 
                 PlotShapeDrawer.DrawAxis(-1, Chart.Axis(0), Chart.Meta, Graph)
                 PlotShapeDrawer.DrawAxis(-1, Chart.Axis(1), Chart.Meta, Graph)
@@ -1725,7 +1726,7 @@ Module PieChartRenderer
 
                     ' Checked once per item. An item already started runs to its end, except the
                     ' slices, which check again every 1000 rows.
-                    If Worker.CancellationPending Then Return
+                    If Worker.CancellationPending Then GoTo RestoreSubstitutedLabels
 
                     ItemCode = PointIndex(Chart.Order(OrderNum))
 
@@ -1803,6 +1804,7 @@ Module PieChartRenderer
             End Using
         End Using
 
+RestoreSubstitutedLabels:
         ' Every label handed to SubstituteLabel above is restored here. A label added to one list
         ' needs adding to the other.
         PlotWriter2.RestoreLabel(Chart.Axis(2).Label)
