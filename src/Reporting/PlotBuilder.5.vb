@@ -105,6 +105,7 @@ Partial Friend NotInheritable Class PlotBuilder
 
         ' The summary row is read from the last row entry, at the limit set selected by
         ' _columnCursor.
+        ReDim _rowValues(7)
         With _plotGroups(_analysisInput.Order)
             ReportPrinter.ApplyFormatting(_plotHeader, 1, 1)
             ReportPrinter.WriteCells(StringTable.GetString(1125099), 0, _plotHeader)
