@@ -177,9 +177,12 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
             ' The estimate-based standard error is zero when SuccessCount is 0 or SampleSize, so
             ' HZ is only set strictly between them. Otherwise it keeps the value passed in.
             If (SuccessCount > 0) And (SuccessCount < SampleSize) Then HZ.Lower = (ObservedProportion - P0 + ContinuityCorrection) / StandardErrorAtEstimate
-        Else
+        ElseIf ObservedProportion > P0 Then
             HT.Lower = (ObservedProportion - P0 - ContinuityCorrection) / StandardErrorAtNull
             If (SuccessCount > 0) And (SuccessCount < SampleSize) Then HZ.Lower = (ObservedProportion - P0 - ContinuityCorrection) / StandardErrorAtEstimate
+        Else
+            HT.Lower = 0
+            If (SuccessCount > 0) And (SuccessCount < SampleSize) Then HZ.Lower = 0
         End If
 
         ' One statistic serves all three alternatives, and only the tail probabilities differ.
@@ -243,6 +246,7 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
             ' lower tail is 1.
             Case -1
                 LowerTailProbability = 1
+                UpperTailProbability = 0
             Case 0
                 ' Outcome 0 is already closer than x, so nothing lies in the lower tail.
                 LowerTailProbability = 0
