@@ -1007,7 +1007,7 @@ StepStage:
                         variance = 1.0 / (invRatio * invRatio * varSum)
                         sdTerm = Sqrt(Abs(variance))
                         numer = (success2 - n2 * rootP2) / q2
-                        statistic = numer / Sqrt(sdTerm)
+                        statistic = numer / sdTerm
                     Else
                         statistic = -1.7E+308
                     End If
@@ -1050,7 +1050,7 @@ StepStage:
                         skewTerm = q2 * (q2 - rootP2) / ((n2 * rootP2) ^ 2)
                         skewTerm = skewTerm - q1 * (q1 - rootP1) / ((n1 * rootP1) ^ 2)
                         skewTerm = skewTerm * (varSum ^ (-1.5))
-                        numer = (success2 - n2 * rootP2) / sdTerm
+                        numer = (success2 - n2 * rootP2) / q2
                         statistic = numer / Sqrt(variance)
                     Else
                         statistic = -1.7E+308
