@@ -192,6 +192,7 @@ NLIN40:
                     InitialStep = 1
                     MinStep = InitialStep
                     For ParmIndex = 1 To PlotParms.NumParms
+                        Ratio2 = InitialStep
                         If Direction(ParmIndex) < 0 Then
                             AbsA = Math.Abs(MaxBound(ParmIndex) - SavedParms(ParmIndex))
                             AbsB = Math.Abs(Direction(ParmIndex))
