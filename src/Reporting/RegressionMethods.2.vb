@@ -71,8 +71,8 @@ Partial Module RegressionMethods
             ' The loop counter is the field LR.BT.j because AccumulateBootstrapSample reads BT.j
             ' to know which replicate slot to fill.
             For .j = 1 To NBoot
-                ProgressReporter.FillSampleArray(.N, sampleIdx)
                 For ii = 1 To .Redos
+                    ProgressReporter.FillSampleArray(.N, sampleIdx)
                     AccumulateBootstrapSample(x, y, wt, ei, sampleIdx, LR.BT)
                     If LR.BT.Trouble = 0 Then Exit For
                 Next ii
