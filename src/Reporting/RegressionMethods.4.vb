@@ -96,6 +96,7 @@ Partial Module RegressionMethods
 					End If
 				End If
 			Case 0
+				e.Predicted = -1.7E+308
 				e.CooksD = -1.7E+308
 				e.CovRatio = -1.7E+308
 				e.DFBetas(0) = -1.7E+308
