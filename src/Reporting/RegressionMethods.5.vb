@@ -11,7 +11,7 @@ Partial Friend Module RegressionMethods
 			' The t value uses Alpha/2 for two-sided intervals. Fcrit is the square root of twice
 			' an F critical value with 2 and df degrees of freedom.
 			A.TCrit = Math.Abs(NormalDistribution.StudentTCrit(A.Alpha / 2, A.df))
-			A.Fcrit = Math.Sqrt(Math.Abs(2 * NormalDistribution.FTstCrit(1 - A.Alpha / 2, 2, A.df)))
+			A.Fcrit = Math.Sqrt(Math.Abs(2 * NormalDistribution.FTstCrit(1 - A.Alpha, 2, A.df)))
 		Else
 			A.TCrit = 0
 			A.Fcrit = 0
