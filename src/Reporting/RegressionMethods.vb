@@ -242,7 +242,7 @@ Partial Module RegressionMethods
                     i = NCases(k)
                     Temp = W(k)
                     XX = X(i) - XY
-                    XVar = XX * XX - X2X2
+                    XVar = X(i) * X(i) - X2X2
                     YVar = Y(i) - YY
                     X2X = X2X + Temp * XX * XX
                     XQ = XQ + Temp * XX * XVar
@@ -258,8 +258,8 @@ Partial Module RegressionMethods
                 '    CALCULATE QUADRATIC COEFFICIENTS
                 '
                 If Det > EPS Then
-                    Slope = (QQ * X2Y + XQ * QY) / Det
-                    Quadratic = (XQ * X2Y + X2X * QY) / Det
+                    Slope = (QQ * X2Y - XQ * QY) / Det
+                    Quadratic = (X2X * QY - XQ * X2Y) / Det
                     Intercept = YY - Slope * XY - Quadratic * X2X2
                 ElseIf X2X > EPS Then
                     '
@@ -1049,8 +1049,10 @@ Partial Module RegressionMethods
 
         If Temp < 0 Then
             PVAL = (Temp + 1) / System.Math.Sqrt(VarS)
-        Else
+        ElseIf Temp > 0 Then
             PVAL = (Temp - 1) / System.Math.Sqrt(VarS)
+        Else
+            PVAL = 0.0
         End If
     End Sub
 
