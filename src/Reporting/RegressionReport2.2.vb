@@ -209,8 +209,9 @@ Partial Friend NotInheritable Class RegressionReport2
                 ' aborting.
                 If Len(.S.ErrStr) > 0 Then .FormError = .S.ErrStr : .S.ErrStr = "" : GoTo L2
                 .Mdl.VLab(.YPos) = ColumnWriter.FormatFactor(.YVars(.YNum), _pageNumber, 0)
-                .Mdl.Vars(.YPos) = .YVars(.YNum)
-                .Vt(.YPos) = .YVars(.YNum).Var
+                .Mdl.Vars(.YPos) = .YVars(.YNum).Clone
+                .Mdl.Vars(.YPos).Fixed = 1
+                .Vt(.YPos) = .YVars(.YNum).Var.Clone
                 If .MaxColUsed < .YVars(.YNum).Var.VarNo Then _
                 .MaxColUsed = .YVars(.YNum).Var.VarNo
                 .ZWarn = 0
