@@ -56,7 +56,7 @@ Private Sub ComputeResidualStatistics()
           If Math.Abs(CurrentObservation.Actual) > ReportSettings.Epsilon Then
             .AAPError = .AAPError + Math.Abs(CurrentObservation.Interval.Residual / CurrentObservation.Actual)
             .AAPErrorN = .AAPErrorN + 1
-          ElseIf Math.Abs(CurrentObservation.Interval.Predicted) > 0 Then
+          ElseIf Math.Abs(CurrentObservation.Interval.Predicted) > ReportSettings.Epsilon Then
             .AAPError = .AAPError + Math.Abs(CurrentObservation.Interval.Residual / CurrentObservation.Interval.Predicted)
             .AAPErrorN = .AAPErrorN + 1
           Else

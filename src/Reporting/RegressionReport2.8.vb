@@ -50,7 +50,7 @@ Partial Friend NotInheritable Class RegressionReport2
                 If Math.Abs(_currentRow.Actual) > ReportSettings.Epsilon Then
                     _analysis.AAPError = _analysis.AAPError + Math.Abs(_currentRow.Interval.Residual / _currentRow.Actual)
                     _analysis.AAPErrorN = _analysis.AAPErrorN + 1
-                ElseIf Math.Abs(_currentRow.Interval.Predicted) > 0.0 Then
+                ElseIf Math.Abs(_currentRow.Interval.Predicted) > ReportSettings.Epsilon Then
                     _analysis.AAPError = _analysis.AAPError + Math.Abs(_currentRow.Interval.Residual / _currentRow.Interval.Predicted)
                     _analysis.AAPErrorN = _analysis.AAPErrorN + 1
                 Else

@@ -126,7 +126,7 @@ Namespace Reporting
                     If Abs(_currentRecord.ActualY) > ReportSettings.Epsilon Then
                         _regressionResult.AAPError = _regressionResult.AAPError + Abs(_currentRecord.Interval.Resid / _currentRecord.ActualY)
                         _regressionResult.AAPErrorN = _regressionResult.AAPErrorN + 1
-                    ElseIf Abs(_currentRecord.Interval.Predicted) > 0 Then
+                    ElseIf Abs(_currentRecord.Interval.Predicted) > ReportSettings.Epsilon Then
                         _regressionResult.AAPError = _regressionResult.AAPError + Abs(_currentRecord.Interval.Resid / _currentRecord.Interval.Predicted)
                         _regressionResult.AAPErrorN = _regressionResult.AAPErrorN + 1
                     Else

@@ -105,7 +105,7 @@ Namespace Reporting
                     If Math.Abs(_currentRow.Y) > ReportSettings.Epsilon Then
                         _model.AAPError = _model.AAPError + Math.Abs(_currentRow.Interval.Residual / _currentRow.Y)
                         _model.AAPErrorN = _model.AAPErrorN + 1
-                    ElseIf Math.Abs(_currentRow.Interval.Predicted) > 0 Then 'if the denominator in APE formula is zero..but not the estimate itself
+                    ElseIf Math.Abs(_currentRow.Interval.Predicted) > ReportSettings.Epsilon Then 'if the denominator in APE formula is zero..but not the estimate itself
                         _model.AAPError = _model.AAPError + Math.Abs(_currentRow.Interval.Residual / _currentRow.Interval.Predicted)
                         _model.AAPErrorN = _model.AAPErrorN + 1
                     Else

@@ -92,7 +92,7 @@ Partial NotInheritable Class ReportBuilder22
                 If Math.Abs(_currentObservation.Actual) > ReportSettings.Epsilon Then
                     Results.AAPError = Results.AAPError + Math.Abs(_currentObservation.Fit.Residual / _currentObservation.Actual)
                     Results.AAPErrorN = Results.AAPErrorN + 1
-                ElseIf Math.Abs(_currentObservation.Fit.Predicted) > 0 Then
+                ElseIf Math.Abs(_currentObservation.Fit.Predicted) > ReportSettings.Epsilon Then
                     Results.AAPError = Results.AAPError + Math.Abs(_currentObservation.Fit.Residual / _currentObservation.Fit.Predicted)
                     Results.AAPErrorN = Results.AAPErrorN + 1
                 Else

@@ -144,7 +144,7 @@ Partial Friend NotInheritable Class ReportBuilder5
 
                     _model.AAPErrorN = _model.AAPErrorN + 1
 
-                ElseIf Math.Abs(_currentRow.Diag.Predicted) > 0 Then
+                ElseIf Math.Abs(_currentRow.Diag.Predicted) > ReportSettings.Epsilon Then
 
                     _model.AAPError = _model.AAPError + Math.Abs(_currentRow.Diag.Residual / _currentRow.Diag.Predicted)
 

@@ -99,7 +99,7 @@ Namespace Reporting
                     If Math.Abs(_currentObservation.ActualValue) > ReportSettings.Epsilon Then
                         _regressionModel.AAPError = _regressionModel.AAPError + Math.Abs(_currentObservation.Interval.Residual / _currentObservation.ActualValue)
                         _regressionModel.AAPErrorN = _regressionModel.AAPErrorN + 1
-                    ElseIf Math.Abs(_currentObservation.Interval.Predicted) > 0 Then
+                    ElseIf Math.Abs(_currentObservation.Interval.Predicted) > ReportSettings.Epsilon Then
                         _regressionModel.AAPError = _regressionModel.AAPError + Math.Abs(_currentObservation.Interval.Residual / _currentObservation.Interval.Predicted)
                         _regressionModel.AAPErrorN = _regressionModel.AAPErrorN + 1
                     Else
