@@ -256,7 +256,7 @@ Partial Friend NotInheritable Class RegressionReport3
 		' written.
 		If _stateFlag = 0 Then
 			MsgBox(_messages(26), MsgBoxStyle.OkOnly)
-			Exit Sub
+			GoTo L0
 		End If
 
 		' Projection and factorization run only when group variables were given; otherwise
