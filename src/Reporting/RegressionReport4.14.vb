@@ -58,6 +58,9 @@ Partial Friend NotInheritable Class RegressionReport4
         End If
         Phrase = StringTable.GetString(955773)
         RegressionMethods.WriteDetailRowsCompact(Phrase, _regression.FmtSE, _regression.FmtPr, _regression.BT.LRB.S, _regression.BT.NAlphas, _regression.BT.Alpha, _regression.Dbl, _document)
+        If (ReportSettings.PageLayout.CurrentPage + Precision > ReportSettings.PageLayout.PageLimit) Then
+            WriteHeader()
+        End If
         If (_regression.BT.NoInt = 0) Then
             Phrase = StringTable.GetString(955826)
             RegressionMethods.WriteDetailRowsCompact(Phrase, _regression.FmtB, _regression.FmtPr, _regression.BT.LRB.Bo0, _regression.BT.NAlphas, _regression.BT.Alpha, _regression.Dbl, _document)

@@ -59,6 +59,9 @@ Partial Friend NotInheritable Class ReportBuilder8
          End If
 
          RegressionMethods.WriteDetailRowsCompact(StringTable.GetString(955773), _regression.FmtSE, _regression.FmtPr, _regression.BT.LRB.S, _regression.BT.NAlphas, _regression.BT.Alpha, _regression.Dbl, _document)
+         If ReportSettings.PageLayout.CurrentPage + _alphaCount > ReportSettings.PageLayout.PageLimit Then
+            Call StartNewPage()
+         End If
 
          If _regression.BT.NoInt = 0.0# Then
             RegressionMethods.WriteDetailRowsCompact(StringTable.GetString(955826), _regression.FmtB, _regression.FmtPr, _regression.BT.LRB.Bo0, _regression.BT.NAlphas, _regression.BT.Alpha, _regression.Dbl, _document)
