@@ -417,12 +417,13 @@ ByeBye:
 		
 		StringSplitter.ShowFatalError()
 		Resume CleanUp
-' Validation failures end here. Unlike the runtime-error path, this does not run CleanUp, so the
-' Oh flag restore and page refresh are skipped.
+' Validation failures end here. Like the runtime-error path, this then goes to CleanUp, so the
+' Oh flag restore and page refresh still run.
 ShowError: 
 		
 		System.Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
 		MsgBox(_regression.FormError, MsgBoxStyle.OkOnly)
+		GoTo CleanUp
 	End Sub
 End Class
 End Namespace

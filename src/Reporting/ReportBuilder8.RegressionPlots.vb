@@ -441,11 +441,12 @@ L1:
         Call StringSplitter.ShowFatalError()
         ' Resuming at L0 lets the restore loop and the display refresh run after a fatal error.
         Resume L0
-' Input errors land here. The cursor is reset and the message is shown, and the routine ends
-' without passing through L0.
+' Input errors land here. The cursor is reset and the message is shown, and the routine then
+' passes through L0, so the cell restore and the page refresh still run.
 L2:
         System.Windows.Forms.Cursor.Current = Cursors.Default
         MsgBox(_regression.FormError)
+        GoTo L0
 
     End Sub
 
