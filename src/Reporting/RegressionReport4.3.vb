@@ -10,14 +10,14 @@ Partial Friend NotInheritable Class RegressionReport4
         NOHStr = "0131 0032 0004 0037 0034 0035 0038 0039 "
         NOHStr = NOHStr & "0045 0046 0047 0048 0049 0057 "
         NOHStr = NOHStr & "0058 0059 0060 0061 0062 0075 "
-        d.NOh = Len(NOHStr) / 4
+        d.NOh = Len(NOHStr) / 5
         ' Only entries 1 to NOh are filled, and entry 0 stays unused.
         ReDim d.Oh(d.NOh)
         d.AllRows = CInt(GetType(Math).InvokeMember(StringTable.GetString(180515), System.Reflection.BindingFlags.InvokeMethod Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.Static, Nothing, Nothing, New Object() {ckcol(15).cl(0)}))
 
 
         For k = 1 To d.NOh
-            ni = Val(Mid(NOHStr, (k - 1) * 4 + 1, 4))
+            ni = Val(Mid(NOHStr, (k - 1) * 5 + 1, 4))
             ' The sign records the option's prior state (negative means it was off), and later
             ' loops use Math.Abs to recover the index.
             If ckcol(ni).cl(0) = 0 Then
