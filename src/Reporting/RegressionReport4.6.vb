@@ -540,9 +540,9 @@ Namespace Reporting
                 End Select
 
                 ' Clearing OutputLevel when the page reaches PageLimit makes the next listed row
-                ' write the headers again. The comparison with NRowsUsed also clears it on the
-                ' last row used.
-                If OutputLevel = ReportSettings.PageLayout.PageLimit Or SampleCount = _regression.NRowsUsed Then
+                ' write the headers again. The comparison with LagCount also clears it on the
+                ' last row of the loop.
+                If OutputLevel = ReportSettings.PageLayout.PageLimit Or SampleCount = LagCount Then
                     OutputLevel = 0
                 End If
             Next
