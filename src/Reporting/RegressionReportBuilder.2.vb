@@ -177,6 +177,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
             ReDim Preserve Factors(VarCount)
             ResultOffset = 0
             GroupWeight = 1
+            WeightColumn = 0
         End If
         ReDim GroupNames(VarCount)
         GroupNames(0) = Messages(32)
