@@ -46,7 +46,8 @@ Partial Friend NotInheritable Class RegressionReportBuilder
                 CellWriter.ReadRecord(RowCounter, VarCount, ValueList, ValueBuffer, SkipFlag)
 
                 If SkipFlag = 0 Then
-                    ValidRowTotal = SelectedCount
+                    ValidRowTotal = ValidRowTotal + 1
+                    RowIndexList(ValidRowTotal) = RowCounter
 
                     If WeightColumn > 0 Then
                         GroupWeight = CDbl(ValueBuffer(WeightColumn))
@@ -89,7 +90,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
                     MissingFlag = 0
                     For RowCursor = 1 To MaxIndex
                         ' -1.7E+308 marks a missing value here, as DBNull does.
-                        If ValueBuffer(Factors(RowCursor).Var.VarNo) = -1.7E+308 Then
+                        If Not IsDBNull(ValueBuffer(Factors(RowCursor).Var.VarNo)) AndAlso ValueBuffer(Factors(RowCursor).Var.VarNo) = -1.7E+308 Then
                             MissingFlag = -1
                         End If
                         If IsDBNull(ValueBuffer(Factors(RowCursor).Var.VarNo)) Then
@@ -99,6 +100,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
 
                     If MissingFlag = 0 Then
                         ValidRowTotal = ValidRowTotal + 1
+                        RowIndexList(ValidRowTotal) = RowCounter
                     End If
                 End If
             End If
@@ -162,7 +164,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
                     WeightedSum = WeightedSum + ValueBuffer(Factors(ItemIndex).Var.VarNo) * Results(CurrentGroup).Coefficients(InnerIndex)
                 Next InnerIndex
                 XValues(CurrentRow) = WeightedSum
-                If Not IsDBNull(YValues(CurrentRow)) Then
+                If Not IsDBNull(YValues(CurrentRow)) AndAlso YValues(CurrentRow) <> -1.7E+308 Then
                     Residuals(CurrentRow) = YValues(CurrentRow) - WeightedSum
                     FiniteCount = FiniteCount + 1
                     ' ResidualCopy is packed from 1 to FiniteCount with only the computed

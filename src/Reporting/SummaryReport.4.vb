@@ -46,7 +46,7 @@ Partial Friend NotInheritable Class SummaryReport
                     Density = Density + Items(Factors2(Index).Var.VarNo) * _caseRecords(_factorIndex).ScaledCoefficients(Color)
                 Next
                 Payloads(CurrentRow) = Density
-                If Not IsDBNull(Attachments(CurrentRow)) Then
+                If Not IsDBNull(Attachments(CurrentRow)) AndAlso Attachments(CurrentRow) <> -1.7E+308 Then
                     Targets(CurrentRow) = Attachments(CurrentRow) - Density
                     ' Flags counts only cases that have both a prediction and an actual value, so
                     ' Residuals(1 to Flags) holds those residuals packed in case order.

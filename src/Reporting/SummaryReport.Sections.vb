@@ -46,7 +46,8 @@ Namespace Reporting
                 CellWriter.ReadRecord(Top, Frame, ValueRows, Items, Left)
 
                 If Left = 0 Then
-                    Right = Bottom
+                    Right = Right + 1
+                    _selectedCases(Right) = Top
 
                     If Cursor > 0 Then
                         Drift = CDbl(Items(Cursor))
@@ -89,7 +90,7 @@ Namespace Reporting
                     Kind = 0
                     For Delay = 1 To LastRow
                         ' -1.7E+308 marks a missing value here, as DBNull does.
-                        If Items(Factors2(Delay).Var.VarNo) = -1.7E+308 Then
+                        If Not IsDBNull(Items(Factors2(Delay).Var.VarNo)) AndAlso Items(Factors2(Delay).Var.VarNo) = -1.7E+308 Then
                             Kind = -1
                         End If
                         If IsDBNull(Items(Factors2(Delay).Var.VarNo)) Then
@@ -99,6 +100,7 @@ Namespace Reporting
 
                     If Kind = 0 Then
                         Right = Right + 1
+                        _selectedCases(Right) = Top
                     End If
                 End If
             End If
