@@ -254,7 +254,7 @@ Partial Friend NotInheritable Class RegressionReportWriter
 
             'Do the expose variables.
             For K = 1 To .NumCXVars
-                CellWriter.FillBlankLevels(.Model.Vars(.NumNXVars + K + .Model.Intercept))
+                CellWriter.FillBlankLevels(.Model.Vars(.NumNXVars + K))
             Next K
 
             ReDim .Model.VLab(.NumVars)
