@@ -145,7 +145,7 @@ Partial Public NotInheritable Class GeoRegCode
                 CurrentDf = PS.Model.Terms(J).NumDF : Cells(1) = StringTable.GetString(1072565)
                 Cells(2) = CurrentDf
                 DifLL = -1.7E+308
-                If (PS.LogLikeMax <> -1.7E+308) And (PS.LogLike <> -1.7E+308) Then DifLL = 2 * (PS.LogLikeMax - PS.LogLike0)
+                If (PS.LogLikeMax <> -1.7E+308) And (PS.LogLike0 <> -1.7E+308) Then DifLL = 2 * (PS.LogLikeMax - PS.LogLike0)
                 Cells(3) = ValueFormatter.FormatValue(DifLL, Formats(10))
 
             ElseIf J = PS.Model.NumTerms + 1 Then

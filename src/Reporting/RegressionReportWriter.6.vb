@@ -155,7 +155,7 @@ Partial Friend NotInheritable Class RegressionReportWriter
                 RowValues(1) = StringTable.GetString(1072565)
                 RowValues(2) = CurrentDf
                 LRT = -1.7E+308
-                If d.LogLikeMax <> -1.7E+308 And d.LogLike <> -1.7E+308 Then
+                If d.LogLikeMax <> -1.7E+308 And d.LogLike0 <> -1.7E+308 Then
                     LRT = 2 * (d.LogLikeMax - d.LogLike0)
                 End If
                 RowValues(3) = ValueFormatter.FormatValue(LRT, NumberFormats(10))
