@@ -213,7 +213,7 @@ Partial Friend NotInheritable Class RegressionReportWriter
                                     ' to (y - mu) / (alpha*(1 + alpha*mu)).
                                     model.Grad(0) = model.Grad(0) + rows(rowIdx).W * (gradAlpha + ((rows(rowIdx).Y - rows(rowIdx).XExp) / (alpha * onePlusAlphaMu)))
                                 End If
-                                hessAlpha = gradAlpha * gradAlpha + rows(rowIdx).XExp * invAlphaSq / onePlusAlphaMu
+                                hessAlpha = gradAlpha * gradAlpha
                                 If (onePlusAlphaMu > 0) Then
                                     hessAlpha = hessAlpha + rows(rowIdx).XExp * invAlphaSq / onePlusAlphaMu
                                 End If
