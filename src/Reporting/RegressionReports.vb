@@ -236,6 +236,7 @@ Module RegressionReports
                 gf.MCCount = gf.MCCount + 1.0
                 ComputePairwiseDistances(tgf, G)
                 'Store number that equal or exceed those from original data.
+                If gf.MCNXVals > 0 Then
                 If tgf.MCXX(0, 0) >= gf.MCXX(0, 0) Then
                     gf.MCXXC(0, 0) += 1.0
                 End If
@@ -246,6 +247,7 @@ Module RegressionReports
                         End If
                     Next j
                 Next i
+                End If
                 For k = 1 To GP(1).NumParms
                     If tgf.MCBB(0, 0, k) >= gf.MCBB(0, 0, k) Then
                         gf.MCBBC(0, 0, k) += 1.0
