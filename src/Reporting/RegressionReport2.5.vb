@@ -102,7 +102,7 @@ Partial Friend NotInheritable Class RegressionReport2
 
       If _analysis.DW.NegProb < 0 Then
          _statusText = ""
-      ElseIf _analysis.DW.NegProb < _analysis.AlphaTests Then
+      ElseIf _analysis.DW.NegProb < _analysis.AlphaAssumptions Then
          _statusText = StringTable.GetString(199614)
       Else
          _statusText = StringTable.GetString(199621)
@@ -137,7 +137,7 @@ Partial Friend NotInheritable Class RegressionReport2
 
       If _analysis.CO.DW.NegProb < 0 Then
          _statusText = ""
-      ElseIf _analysis.CO.DW.NegProb < _analysis.AlphaTests Then
+      ElseIf _analysis.CO.DW.NegProb < _analysis.AlphaAssumptions Then
          _statusText = StringTable.GetString(199614)
       Else
          _statusText = StringTable.GetString(199621)

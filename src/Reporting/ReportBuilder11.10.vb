@@ -129,10 +129,10 @@ Namespace Reporting
                     ValueFormatter.FormatValue(_regressionResult.DW.PosProb, _regressionResult.Fmt(8)), _zeroIndex,
                     StatusText, 0, _header)
 
-            ' Same rule for the negative side, but the comparison is against AlphaTests.
+            ' Same rule for the negative side, compared against the same AlphaAssumptions level.
             If _regressionResult.DW.NegProb < 0 Then
                 StatusText = ""
-            ElseIf _regressionResult.DW.NegProb < _regressionResult.AlphaTests Then
+            ElseIf _regressionResult.DW.NegProb < _regressionResult.AlphaAssumptions Then
                 StatusText = StringTable.GetString(199614)
             Else
                 StatusText = StringTable.GetString(199621)

@@ -49,8 +49,8 @@ Partial Friend NotInheritable Class ReportBuilder6
         ReportPrinter.ApplyFormatting(_header, 0, 0)
         ReportPrinter.WriteCells(StringTable.GetString(864021), 0, ValueFormatter.FormatValue(_regressionModel.DW.DW, _regressionModel.FmtPr), _defaultIndex, _header)
 
-        ' A negative probability prints with an empty label. The positive side is compared with
-        ' AlphaAssumptions, the negative side with AlphaTests.
+        ' A negative probability prints with an empty label. Both sides are compared with
+        ' AlphaAssumptions.
         If (_regressionModel.DW.PosProb < 0.0#) Then
             _freqLabel = ""
         ElseIf (_regressionModel.DW.PosProb < _regressionModel.AlphaAssumptions) Then
@@ -61,7 +61,7 @@ Partial Friend NotInheritable Class ReportBuilder6
         ReportPrinter.WriteCells(StringTable.GetString(954332), 0, ValueFormatter.FormatValue(_regressionModel.DW.PosProb, _regressionModel.FmtPr), _defaultIndex, _freqLabel, 0, _header)
         If (_regressionModel.DW.NegProb < 0.0#) Then
             _freqLabel = ""
-        ElseIf (_regressionModel.DW.NegProb < _regressionModel.AlphaTests) Then
+        ElseIf (_regressionModel.DW.NegProb < _regressionModel.AlphaAssumptions) Then
             _freqLabel = StringTable.GetString(199614)
         Else
             _freqLabel = StringTable.GetString(199621)
