@@ -171,9 +171,13 @@ Namespace Reporting
                 ElseIf _regressionResult.DfBetasFlag = 1 Then
                     ' if DF Betas are needed and there are filters but a missing value is encountered
                     ' then set the DfBetas value to MISSCODE
-                    For _rowIndex2 = 1 To _regressionResult.NAX1
+                    For _rowIndex2 = 0 To _regressionResult.NAX
                         _rowIndex = _regressionResult.i(_rowIndex2)
-                        _dataMatrix(_columnIndex2, _rowIndex) = -1.7E+308
+                        If _rowIndex <> 0 Then
+                            _dataMatrix(_columnIndex2, _rowIndex) = -1.7E+308
+                        Else
+                            _dataMatrix(_columnIndex2, _regressionResult.NAX1) = -1.7E+308
+                        End If
                     Next _rowIndex2
                 End If
 

@@ -126,8 +126,9 @@ Partial NotInheritable Class ReportBuilder22
                     Results.A.Resid(Results.NumNoMissResid) = _currentObservation.Fit.Residual
                 End If
             ElseIf Results.DfBetasFlag = 1 Then
-                For RowIndex = 1 To Results.NAX1
+                For RowIndex = 0 To Results.NAX
                     _rowIndex = Results.i(RowIndex)
+                    If _rowIndex = 0 Then _rowIndex = Results.NAX1
                     _coefficientMatrix(AlphaIndex, _rowIndex) = -1.7E+308
                 Next
             End If

@@ -132,8 +132,9 @@ Partial Friend NotInheritable Class ReportBuilder24
                     _modelResults.A.Resid(_modelResults.NumNoMissResid) = _currentObs.Interval.Resid
                 End If
             ElseIf _modelResults.DfBetasFlag = 1 Then
-                For LoopIndex = 1 To _modelResults.NaxPlusOne
+                For LoopIndex = 0 To _modelResults.Nax
                     _rowIndex = _modelResults.i(LoopIndex)
+                    If _rowIndex = 0 Then _rowIndex = _modelResults.NaxPlusOne
                     _coefficientMatrix(_alphaIndex, _rowIndex) = -1.7E+308
                 Next LoopIndex
             End If

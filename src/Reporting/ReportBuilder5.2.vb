@@ -209,9 +209,10 @@ Partial Friend NotInheritable Class ReportBuilder5
 
             ElseIf _model.DfBetasFlag = 1 Then
 
-                For _rowIndex2 = 1 To _model.NAX1
+                For _rowIndex2 = 0 To _model.NAX
 
                     _rowIndex = _model.i(_rowIndex2)
+                    If _rowIndex = 0 Then _rowIndex = _model.NAX1
 
                     _valueGrid(_alphaIndex, _rowIndex) = -1.7E+308
 

@@ -135,8 +135,9 @@ Namespace Reporting
                         _regressionModel.A.Resid(_regressionModel.NumNoMissResid) = _currentObservation.Interval.Residual
                     End If
                 ElseIf _regressionModel.DfBetasFlag = 1 Then
-                    For _alphaIndex = 1 To _regressionModel.NAX1
+                    For _alphaIndex = 0 To _regressionModel.NAX
                         _termIndex = _regressionModel.i(_alphaIndex)
+                        If _termIndex = 0 Then _termIndex = _regressionModel.NAX1
                         _matrix(_outlierCount, _termIndex) = -1.7E+308
                     Next
                 End If
