@@ -200,14 +200,14 @@ Partial Friend NotInheritable Class ReportBuilder12
                 _rowValues(4) = ValueFormatter.FormatValue(_crossoverFraction, YFormat)
                 _rowValues(5) = ValueFormatter.FormatValue(_pValue, YFormat)
                 ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), DoubleFlag, _rowValues(4), DoubleFlag, _rowValues(5), DoubleFlag, _report)
-                ' A full page or the last model resets the count, so the next printed model starts
-                ' a fresh title block and headings.
-                If _linesOnPage = ReportSettings.PageLayout.PageLimit Or _precisionDigits = _dataSet.NumModels Then
+            End If
+            ' A full page or the last model resets the count, so the next printed model starts
+            ' a fresh title block and headings.
+            If _linesOnPage = ReportSettings.PageLayout.PageLimit Or _precisionDigits = _dataSet.NumModels Then
 
-                    _linesOnPage = 0
-                    ReportPrinter.WriteBlankLine(_report)
+                _linesOnPage = 0
+                ReportPrinter.WriteBlankLine(_report)
 
-                End If
             End If
         Next _precisionDigits
 
