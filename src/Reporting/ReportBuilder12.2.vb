@@ -184,7 +184,7 @@ Namespace Reporting
                 If _precisionDigits = _dataSet.ResponseIndex Then _
                 _valueItems(_precisionDigits).InternalType = FENBEFEN.Enums._InternalType.TextOrNumeric
                 If _precisionDigits > _dataSet.FactorMissingCount And
-                _precisionDigits <= _dataSet.ReportData.NumXVars + _dataSet.CovariateCount Then _
+                _precisionDigits <= _dataSet.ReportData.NumXVars Then _
                 _valueItems(_precisionDigits).InternalType = FENBEFEN.Enums._InternalType.TextOrNumeric
 
                 ' After the loop, _sampleStart holds the highest VarNo among all model variables.
