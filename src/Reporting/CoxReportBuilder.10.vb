@@ -65,7 +65,7 @@ Namespace Reporting
 
 				' Resetting _lineCount makes the next row reprint the title block and column
 				' headers.
-				If _lineCount = ReportSettings.PageLayout.PageLimit Or _currentIndex = _model.NumActiveXs Then
+				If _lineCount = ReportSettings.PageLayout.PageLimit Or _currentIndex = _analysis.NumSubsets Then
 					_lineCount = 0
 					ReportPrinter.WriteBlankLine(_document)
 				End If

@@ -142,7 +142,7 @@ Namespace Reporting
                 ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), OutputFlags, _rowValues(3), OutputFlags, _rowValues(4), OutputFlags, _rowValues(5), OutputFlags, _sheet)
 
                 'Check if this is the last line on the page.  If so, start a new one.
-                If _linesOnPage = ReportSettings.PageLayout.PageLimit Or ColumnIndex = _subModel.NumActiveXs Then
+                If _linesOnPage = ReportSettings.PageLayout.PageLimit Or ColumnIndex = Data.Window Then
 
                     'If this template is the last on the page, jump to the new page.
                     _linesOnPage = 0

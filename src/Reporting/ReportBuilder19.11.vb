@@ -77,7 +77,7 @@ Namespace Reporting
 
                 ' Resetting the line count makes the next row reprint the title block and column
                 ' headings first.
-                If _linesOnPage = ReportSettings.PageLayout.PageLimit Or _rowIndex2 = _model.NumActiveXs Then
+                If _linesOnPage = ReportSettings.PageLayout.PageLimit Or _rowIndex2 = _analysisData.NumSSCurves Then
 
                     _linesOnPage = 0
 

@@ -61,7 +61,7 @@ Partial Friend NotInheritable Class ReportBuilder23
             Call ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), _blankValue, _rowValues(3), _blankValue, _
                 _rowValues(4), _blankValue, _rowValues(5), _blankValue, _header)
             ' Resetting the count makes the next row reprint the title and column headings.
-            If _linesOnPage = ReportSettings.PageLayout.PageLimit Or _currentX = _coxModel.NumActiveXs Then
+            If _linesOnPage = ReportSettings.PageLayout.PageLimit Or _currentX = _analysis.MaxStep Then
                 _linesOnPage = 0
             End If
         Next _currentX

@@ -95,7 +95,7 @@ Namespace Reporting
                 ' Adds two per term to the doubled drop. Example: 10 with 3 terms gives 16.
                 RowValues(5) = ValueFormatter.FormatValue(_pivotValue + ActiveIndex + ActiveIndex, _formatStrings(6))
                 ReportPrinter.Invoke(RowValues(1), 0, RowValues(2), FieldWidth, RowValues(3), FieldWidth, RowValues(4), FieldWidth, RowValues(5), FieldWidth, Header)
-                If (_linesOnPage = ReportSettings.PageLayout.PageLimit) Or (ActiveIndex = _subModel.NumActiveXs) Then _linesOnPage = 0
+                If (_linesOnPage = ReportSettings.PageLayout.PageLimit) Or (ActiveIndex = _model.Window) Then _linesOnPage = 0
             Next
             ReportPrinter.WriteSectionBreaks(Header)
         End Sub
