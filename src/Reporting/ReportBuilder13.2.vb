@@ -232,7 +232,7 @@ Partial Friend NotInheritable Class ReportBuilder13
         CellWriter.LoadFactorData(Data.ModelType.Vars(Data.Attempts))
 
         For ColumnIndex = 1 To Data.Rows
-            CellWriter.LoadFactorData(Data.ModelType.Vars(Data.Rounds + ColumnIndex + Data.ModelType.Intercept))
+            CellWriter.LoadFactorData(Data.ModelType.Vars(Data.Rounds + ColumnIndex))
         Next ColumnIndex
 
         Data.ModelType.VLab = New String(Data.Outcomes) {}

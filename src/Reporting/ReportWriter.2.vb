@@ -215,7 +215,7 @@ Partial Friend NotInheritable Class ReportWriter
         ' Extract indicator variables
         CellWriter.SetIndicators(_model.ModelType.Vars(_model.Attempts))
         For ActiveIndex = 1 To _model.Rows
-            CellWriter.SetIndicators(_model.ModelType.Vars(_model.Rounds + ActiveIndex + _model.ModelType.Intercept))
+            CellWriter.SetIndicators(_model.ModelType.Vars(_model.Rounds + ActiveIndex))
         Next
 
         ReDim _model.ModelType.VLab(_model.Outcomes)
