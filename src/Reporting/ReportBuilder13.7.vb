@@ -120,8 +120,12 @@ Namespace Reporting
 				_rowValues(4) = ValueFormatter.FormatValue(GridRecords(RowIndex).Gradient, FormatStrings(2))
 				' This table shows tolerance and dispersion without dividing by ResidualVariance,
 				' puts the weight in the last column and has no totals line.
-				_rowValues(5) = ValueFormatter.FormatValue(GridRecords(RowIndex).Tolerance * Data.Minimum, FormatStrings(10))
-				_rowValues(6) = ValueFormatter.FormatValue(GridRecords(RowIndex).Dispersion, FormatStrings(10))
+				If GridRecords(RowIndex).Tolerance <> -1.7E+308 Then
+					_rowValues(5) = ValueFormatter.FormatValue(GridRecords(RowIndex).Tolerance * Data.Minimum, FormatStrings(10))
+				End If
+				If GridRecords(RowIndex).Dispersion <> -1.7E+308 Then
+					_rowValues(6) = ValueFormatter.FormatValue(GridRecords(RowIndex).Dispersion, FormatStrings(10))
+				End If
 				_rowValues(7) = ValueFormatter.FormatValue(GridRecords(RowIndex).Weight, FormatStrings(8))
 
 				ReportPrinter.WriteRow(_rowValues(1), OutputFlags, _rowValues(2), OutputFlags, _rowValues(3), OutputFlags, _rowValues(4), OutputFlags, _rowValues(5), OutputFlags, _rowValues(6), OutputFlags, _rowValues(7), OutputFlags, _sheet)

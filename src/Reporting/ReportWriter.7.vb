@@ -105,9 +105,8 @@ Partial Friend NotInheritable Class ReportWriter
                 RowValues(2) = ValueFormatter.FormatValue(Rows(RowIndex).Scale, _formatStrings(7))
                 RowValues(3) = ValueFormatter.FormatValue(Rows(RowIndex).Leverage, _formatStrings(9))
                 RowValues(4) = ValueFormatter.FormatValue(Rows(RowIndex).Gradient, _formatStrings(2))
-				' Unlike the criteria report, these values are neither divided by the leverage
-				' term nor checked for -1.7E+308.
-				RowValues(5) = ValueFormatter.FormatValue(Rows(RowIndex).Tolerance * _model.Minimum, _formatStrings(10))
+				' Unlike the criteria report, these values are not divided by the leverage term.
+				If Rows(RowIndex).Tolerance <> -1.7E+308 Then RowValues(5) = ValueFormatter.FormatValue(Rows(RowIndex).Tolerance * _model.Minimum, _formatStrings(10))
 				RowValues(6) = ValueFormatter.FormatValue(Rows(RowIndex).Dispersion, _formatStrings(10))
                 RowValues(7) = ValueFormatter.FormatValue(Rows(RowIndex).Weight, _formatStrings(8))
 				ReportPrinter.WriteRow(RowValues(1), FieldWidth, RowValues(2), FieldWidth, RowValues(3), FieldWidth, RowValues(4), FieldWidth, RowValues(5), FieldWidth, RowValues(6), FieldWidth, RowValues(7), FieldWidth, Header)
