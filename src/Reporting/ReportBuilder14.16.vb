@@ -241,10 +241,10 @@ Partial Friend NotInheritable Class ReportBuilder14
 					Case 7
 						count = count + 1
 						With points(count)
-							' X must be set before Y, because Y reads .X. For actual 3, Beta 0.5
+							' X must be set before Y, because Y reads .X. For residual 3, Beta 0.5
 							' and X 4, the point is (4, 5).
 							.X = _currentRow.Obs.Xd(xTerm)
-							.Y = _currentRow.Interval.Actual + _model.Mat.Beta(xTerm) * .X
+							.Y = _currentRow.Interval.Residual + _model.Mat.Beta(xTerm) * .X
 							.Group = 1
 							.W = 1
 							.F = 1
