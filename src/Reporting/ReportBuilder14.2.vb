@@ -144,8 +144,9 @@ Namespace Reporting
                         _model.A.Resid(_model.NumNoMissResid) = _currentRow.Interval.Residual
                     End If
                 ElseIf _model.DfBetasFlag = 1 Then
-                    For _rowIndex2 = 1 To _model.NaxPlusOne
+                    For _rowIndex2 = 0 To _model.Nax
                         _rowIndex = _model.i(_rowIndex2)
+                        If _rowIndex = 0 Then _rowIndex = _model.NaxPlusOne
                         _matrixValues(CurrentAlpha, _rowIndex) = -1.7E+308
                     Next
                 End If
