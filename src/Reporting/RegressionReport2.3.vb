@@ -19,7 +19,7 @@ Namespace Reporting
             _printTarget.Ptt.Line3a = ""
             _printTarget.Ptt.Line3b = ""
             If _analysis.ZWarn <> 0 Then _printTarget.Ptt.Line3a = ReportPrinter.BuildPageLabel()
-            If Len(_analysis.Warning) > 0 Then _printTarget.Ptt.Line4a = _analysis.Warning
+            If Len(_analysis.Warning) > 0 Then _printTarget.Ptt.Line4a = _analysis.Warning Else _printTarget.Ptt.Line4a = ""
 
             ReportSettings.PageLayout.PageBreakFlag = 0
             If _optionItems(257).ParagraphValues(0) <> 0 Then WriteFitStatistics()

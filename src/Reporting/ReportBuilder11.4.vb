@@ -32,7 +32,7 @@ Partial Friend NotInheritable Class ReportBuilder11
         End If
         _header.Ptt.Line3a = "" : _header.Ptt.Line3b = ""
         If _regressionResult.ZWarn Then _header.Ptt.Line3a = ReportPrinter.BuildPageLabel()
-        If Len(_regressionResult.Warning) > 0 Then _header.Ptt.Line4a = _regressionResult.Warning
+        If Len(_regressionResult.Warning) > 0 Then _header.Ptt.Line4a = _regressionResult.Warning Else _header.Ptt.Line4a = ""
 
         ReportSettings.PageLayout.PageBreakFlag = 0
 

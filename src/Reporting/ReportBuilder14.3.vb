@@ -37,7 +37,7 @@ Partial Friend NotInheritable Class ReportBuilder14
         If _model.ZWarn <> 0 Then
             _document.Ptt.Line3a = ReportPrinter.BuildPageLabel()
         End If
-        If Len(_model.Warning) > 0 Then _document.Ptt.Line4a = _model.Warning
+        If Len(_model.Warning) > 0 Then _document.Ptt.Line4a = _model.Warning Else _document.Ptt.Line4a = ""
 
         ' Reset before the sections run so page breaks start fresh for this report.
         ReportSettings.PageLayout.PageBreakFlag = 0

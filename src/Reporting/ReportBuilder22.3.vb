@@ -27,7 +27,7 @@ Partial Friend NotInheritable Class ReportBuilder22
         _document.Ptt.Line3b = ""
         If Results.ZWarn <> 0 Then _document.Ptt.Line3a = ReportPrinter.BuildPageLabel()
 
-        If Len(Results.Warning) > 0 Then _document.Ptt.Line4a = Results.Warning
+        If Len(Results.Warning) > 0 Then _document.Ptt.Line4a = Results.Warning Else _document.Ptt.Line4a = ""
 
         ReportSettings.PageLayout.PageBreakFlag = 0
         If _controlItems(257).ParagraphValues(0) <> 0 Then BuildReport()

@@ -20,8 +20,8 @@ Partial Friend NotInheritable Class ReportBuilder24
 		_header.Ptt.Line3a = ""
 		_header.Ptt.Line3b = ""
 		If _modelResults.ZWarn Then _header.Ptt.Line3a = ReportPrinter.BuildPageLabel()
-		' Line4a is set only for a non-empty warning; otherwise it keeps its earlier value.
-		If Len(_modelResults.Warning) > 0 Then _header.Ptt.Line4a = _modelResults.Warning
+		' Line4a shows the warning, and is cleared when there is none.
+		If Len(_modelResults.Warning) > 0 Then _header.Ptt.Line4a = _modelResults.Warning Else _header.Ptt.Line4a = ""
 		
 		'Initialize variables
 		ReportSettings.PageLayout.PageBreakFlag = 0

@@ -43,7 +43,7 @@ Partial Friend NotInheritable Class ReportBuilder6
 		End If
 
 		'Warning
-		If Len(_regressionModel.Warning) > 0 Then _header.Ptt.Line4a = _regressionModel.Warning
+		If Len(_regressionModel.Warning) > 0 Then _header.Ptt.Line4a = _regressionModel.Warning Else _header.Ptt.Line4a = ""
 
 		ReportSettings.PageLayout.PageBreakFlag = 0
 
