@@ -99,8 +99,8 @@ Partial NotInheritable Class ReportBuilder14
         ' AlphaAssumptions.
         If _model.DW.PosProb < 0 Then LineText = "" Else If _model.DW.PosProb < _model.AlphaAssumptions Then LineText = StringTable.GetString(199614) Else LineText = StringTable.GetString(199621)
         ReportPrinter.WriteCells(StringTable.GetString(954332), 0, ValueFormatter.FormatValue(_model.DW.PosProb, _model.Fmt(8)), DoubleSpaced, LineText, 0, _document)
-        ' NegProb is compared against AlphaTests.
-        If _model.DW.NegProb < 0 Then LineText = "" Else If _model.DW.NegProb < _model.AlphaTests Then LineText = StringTable.GetString(199614) Else LineText = StringTable.GetString(199621)
+        ' NegProb is compared against AlphaAssumptions.
+        If _model.DW.NegProb < 0 Then LineText = "" Else If _model.DW.NegProb < _model.AlphaAssumptions Then LineText = StringTable.GetString(199614) Else LineText = StringTable.GetString(199621)
         ReportPrinter.WriteCells(StringTable.GetString(954413), 0, ValueFormatter.FormatValue(_model.DW.NegProb, _model.Fmt(8)), DoubleSpaced, LineText, 0, _document)
         ReportPrinter.WriteSectionBreaks(_document)
 
