@@ -172,7 +172,7 @@ Partial Friend NotInheritable Class AnalysisState
 				PoissonDetails(RowOffset).Action = 1
 				PoissonDetails(RowOffset).Varin = ColumnCount
 				PoissonDetails(RowOffset).LogLike = Variance
-				PoissonDetails(RowOffset).MX = SecondaryCoxModel.NumActiveXs
+				PoissonDetails(RowOffset).MX = TertiaryCoxModel.NumActiveXs
 				PoissonDetails(RowOffset).NumTerms = Order
 				RowCount = ColumnCount
 				_model.Xs(ColumnCount) = 1

@@ -139,7 +139,7 @@ Partial Friend NotInheritable Class ReportBuilder13
                 DetectionTypes(ReplicateIndex).Action = 1
                 DetectionTypes(ReplicateIndex).Varin = SeedValue
                 DetectionTypes(ReplicateIndex).LogLike = MeanValue
-                DetectionTypes(ReplicateIndex).MX = SecondaryModel.NumActiveXs
+                DetectionTypes(ReplicateIndex).MX = TertiaryModel.NumActiveXs
                 DetectionTypes(ReplicateIndex).NumTerms = RowOffset
                 SampleCount = SeedValue
                 ' Marking the chosen term as included lets the next step's CollectDfVariables and

@@ -153,7 +153,7 @@ Partial Friend NotInheritable Class ReportBuilder19
 				' add
 				_poissonDetails(_sectionCount).Varin = _groupCount
 				_poissonDetails(_sectionCount).LogLike = _meanResponse
-				_poissonDetails(_sectionCount).MX = _fullModel.NumActiveXs
+				_poissonDetails(_sectionCount).MX = _reducedModel.NumActiveXs
 				_poissonDetails(_sectionCount).NumTerms = _covariateCount
 				_sampleSizeN = _groupCount
 				_analysisData.InModel(_groupCount) = 1

@@ -147,7 +147,7 @@ Partial Friend NotInheritable Class ReportBuilder23
                     _poissonDetails(_poissonCount).Action = 1
                     _poissonDetails(_poissonCount).Varin = _eventCount
                     _poissonDetails(_poissonCount).LogLike = _yMinimum
-                    _poissonDetails(_poissonCount).MX = _currentModel.NumActiveXs
+                    _poissonDetails(_poissonCount).MX = _reducedModel.NumActiveXs
                     _poissonDetails(_poissonCount).NumTerms = _bootstrapReps
                     _sampleCount = _eventCount
                     ' Commit the term so the next step builds on it.
