@@ -59,7 +59,7 @@ Partial Friend Class ReportBuilder19
             Case Else
                 _footerText = StringTable.GetString(165885)
         End Select
-        ReportPrinter.WriteCells(StringTable.GetString(898254), 0, _analysisData.RowsUsed, 0, "", 0, "", 0, _headerType)
+        ReportPrinter.WriteCells(StringTable.GetString(898254), 0, _analysisData.RowsUsed, 0, StringTable.GetString(950266), 0, _footerText, 0, _headerType)
 
         ' The count adds adjustment variables to regular ones. For example, 4 + 2 = 6.
         ReportPrinter.WriteCells(StringTable.GetString(959022), 0, _analysisData.NumFreq, 0, StringTable.GetString(959063), 0, _analysisData.NumVariables + _analysisData.NumAdjustVariables, 0, _headerType)
