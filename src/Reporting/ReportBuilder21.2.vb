@@ -259,7 +259,7 @@ Partial Friend NotInheritable Class ReportBuilder21
             _sectionRowCount = (0)
             TitleEnabled = (0)
         End If
-        ReDim Records(17)
+        ReDim Records(18)
         DateXSimIndex = (0)
         _thickness = (0.0)
         For ColumnIndex = 1 To 17
