@@ -245,6 +245,7 @@ Namespace Reporting
 
 
             If _nodeCount = 2 Then
+                _labelCount = 0
                 If _elementTypeCode = 0 Then
                     ReDim _columnLabels(_paneIndex)
                     For ColumnIndex = 1 To _paneIndex
