@@ -7,6 +7,7 @@ Partial Friend NotInheritable Class ReportBuilder21
 
 		If _nodeCount = 0 Then
 			If _decimalPlaces > _groupIndex Then _decimalPlaces = _groupIndex
+			If _compCount > _groupIndex Then _compCount = _groupIndex
 		Else
 			_decimalPlaces = _loadStepCount
 			_compCount = _loadStepCount
