@@ -60,6 +60,7 @@ Partial Friend NotInheritable Class ReportBuilder21
                 ReportPrinter.WriteBlankLine(Sheet)
                 ReportPrinter.ApplyFormatting(Sheet, 1, 1)
             End If
+            FooterWritten = 1
         Else
             ReportPrinter.WriteBlankLine(Sheet)
         End If
