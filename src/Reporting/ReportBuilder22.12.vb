@@ -69,11 +69,11 @@ Partial Friend NotInheritable Class ReportBuilder22
             EvTotal = 0
             For InnerIndex = 1 To ActiveCount 'sum over other components
                 If ReportMode = 1 Then
-                    ' The positive-eigenvalue test uses this row's own eigenvalue; when it fails,
-                    ' EvTotal stays 0 and this variable's column prints as zeros.
-                    If Results.Mat.CorrEv(SectionCounter) > 0 Then EvTotal = EvTotal + Results.Mat.CorrEvC(SectionCounter, InnerIndex) ^ 2 / Results.Mat.CorrEv(InnerIndex)
+                    ' The positive-eigenvalue test uses each component's own eigenvalue; a component
+                    ' that fails adds nothing to EvTotal.
+                    If Results.Mat.CorrEv(InnerIndex) > 0 Then EvTotal = EvTotal + Results.Mat.CorrEvC(SectionCounter, InnerIndex) ^ 2 / Results.Mat.CorrEv(InnerIndex)
                 Else
-                    If Results.Mat.AxxEv(SectionCounter) > 0 Then EvTotal = EvTotal + Results.Mat.AxxEvC(SectionCounter, InnerIndex) ^ 2 / Results.Mat.AxxEv(InnerIndex)
+                    If Results.Mat.AxxEv(InnerIndex) > 0 Then EvTotal = EvTotal + Results.Mat.AxxEvC(SectionCounter, InnerIndex) ^ 2 / Results.Mat.AxxEv(InnerIndex)
                 End If
             Next
             ' Each cell is one component's term divided by EvTotal, so a column sums to 100.
