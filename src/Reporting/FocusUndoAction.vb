@@ -96,7 +96,7 @@ Friend NotInheritable Class FocusUndoAction
                 For i = 0 To Me.LastRangeIndex
                     'get the range at the index from the collection
                     dataBoundRange = Me.SelectedRanges(i)
-                    guard = FilterFileUtilities.ClearUnlockedCells(dataBoundRange.Row + 1, (dataBoundRange.Row + dataBoundRange.RowCount), dataBoundRange.Column + 1, (dataBoundRange.Column + dataBoundRange.ColumnCount), False)
+                    guard = FilterFileUtilities.ClearUnlockedCells(dataBoundRange.Row + 1, (dataBoundRange.Row + dataBoundRange.RowCount), dataBoundRange.Column + 1, (dataBoundRange.Column + dataBoundRange.ColumnCount), False) Or guard
                 Next i
 
                 If guard = True Then
