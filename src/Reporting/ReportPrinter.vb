@@ -277,6 +277,7 @@ Partial Module ReportPrinter
 
             ' The start time is stored as text in the current culture's format.
             ReportSettings.ReportStartTime = System.DateTime.Now.ToString()
+            ReportSettings.ReportCount += 1
         End With
 
     End Sub
