@@ -65,6 +65,18 @@ Public Class MethodComparisonJobTests
     End Sub
 
     ''' <summary>
+    ''' The cusum linearity test of Passing-Bablok (395) on the pairs, the first typed last: the
+    ''' points ranked along the fitted line, 5 above it (+1 each) and 5 below (-1 each), largest
+    ''' running sum 2, 2 / sqrt(5 + 1) = 0.816497. Worked in python.
+    ''' </summary>
+    <Fact>
+    Public Sub PassingBablokCusumOfThePairs()
+        Dim rows = Pairs.Skip(1).Concat(Pairs.Take(1)).ToArray()
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_395_PasBabReg11, 395, Sub(p) SetYAndX(p))
+        ReportRun.AssertShows(report, 0.816497, 0.000001)
+    End Sub
+
+    ''' <summary>
     ''' The scale-invariant variant (396): the ranks shift by half the negative slopes (2 of 45,
     ''' shift 1), so the slope is the 24th, 1.065217, its 95% limits the 12th and 36th, 0.8125 and
     ''' 1.333333, and the intercept -0.307609. Worked in python.
