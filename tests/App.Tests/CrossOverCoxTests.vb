@@ -14,8 +14,8 @@ Public Class CrossOverCoxTests
     Private Shared ReadOnly CrossOverRows()() As String = {({"10", "14", "1"}), ({"12", "15", "1"}), ({"9", "13", "1"}), ({"11", "12", "1"}), ({"15", "11", "2"}), ({"13", "12", "2"}), ({"16", "12", "2"}), ({"14", "13", "2"})}
 
     ''' <summary>Runs a cross-over panel with only the sections kept on switched on.</summary>
-    Private Shared Function RunCrossOver(ByVal item As Func(Of FENBEFEN.PassForm, ToolStripMenuItem), ByVal id As Integer, ByVal keep() As Integer, ByVal setup As Action(Of FENBEFEN.PanelFrm)) As String
-        Return MultivariateTests.RunFromNavigator(CrossOverRows, item, id,
+    Private Shared Function RunCrossOver(ByVal item As Func(Of FENBEFEN.PassForm, ToolStripMenuItem), ByVal id As Integer, ByVal keep() As Integer, ByVal setup As Action(Of FENBEFEN.PanelFrm), Optional ByVal rows()() As String = Nothing) As String
+        Return MultivariateTests.RunFromNavigator(If(rows, CrossOverRows), item, id,
             Sub(p)
                 p.Textbox1(1).Text = "1"
                 p.Textbox1(2).Text = "2"
@@ -51,6 +51,22 @@ Public Class CrossOverCoxTests
         ReportRun.AssertShows(report, 0.559017, 0.00001)
         ReportRun.AssertShows(report, 4.91935, 0.000001)
         ReportRun.AssertShows(report, 0.0026585, 0.0000001)
+    End Sub
+
+    ''' <summary>
+    ''' The cross-over's Mann-Whitney test (145) on period differences without ties, every one of
+    ''' sequence 1 (4, 3, 2, 1) above every one of sequence 2 (-4, -1, -3, -2): U is 16, the largest
+    ''' of the 70 orderings, so the exact two-sided p is 2 / 70 = 0.028571.
+    ''' </summary>
+    <Fact>
+    Public Sub CrossOverMannWhitneyExactProbability()
+        Dim rows()() As String = {({"10", "14", "1"}), ({"12", "15", "1"}), ({"9", "11", "1"}), ({"11", "12", "1"}), ({"15", "11", "2"}), ({"13", "12", "2"}), ({"16", "13", "2"}), ({"14", "12", "2"})}
+        Dim report = RunCrossOver(Function(n) n.P_145_CrossOver, 145, {75},
+            Sub(p)
+                p.Textbox1(69).Text = "0"
+                p.ControlDefs(145).Values(0) = 0
+            End Sub, rows)
+        ReportRun.AssertShows(report, 0.028571, 0.000001)
     End Sub
 
     ''' <summary>
