@@ -35,6 +35,15 @@ Public Class ProportionTests
         Assert.Contains("0.058034", report)
     End Sub
 
+    <Fact>
+    Public Sub CorrectedZTestAtTheHypothesizedProportion()
+        ' 10 of 20 against 0.5: the continuity correction cannot carry the statistic past zero, so
+        ' z is 0 and the two-sided probability 1, not -0.2236 and 0.823063.
+        Dim report As String = Run(Function(p) p.P_057_Prop1, 57, {1, 10}, {3, 0.5}, {18, 0}, {21, 1})
+        Assert.DoesNotContain("-0.2236", report)
+        Assert.DoesNotContain("0.823063", report)
+    End Sub
+
     ''' <summary>Opens the procedure's panel, sets its cells and runs it; returns the report's text.</summary>
     Private Shared Function Run(ByVal item As Func(Of FENBEFEN.PassForm, ToolStripMenuItem), ByVal procedure As Integer, ParamArray settings()() As Double) As String
         AppContext.ActiveDocument.MainForm.Show()
