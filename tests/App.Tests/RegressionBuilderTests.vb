@@ -114,4 +114,23 @@ Public Class RegressionBuilderTests
         ReportRun.AssertShows(report, 107500, 0.5)
     End Sub
 
+    ''' <summary>
+    ''' The sales of ComparableSalesAdjustTheNearestSales valued by the mean of five comparables
+    ''' where there are only four: the mean of all four adjusted prices (102500 115000 105000
+    ''' 117500), 110000, not their sum over five.
+    ''' </summary>
+    <Fact>
+    Public Sub ComparableSalesMeanOfMoreSalesThanThereAre()
+        Dim rows()() As String = {({"", "1500"}), ({"100000", "1450"}), ({"120000", "1600"}), ({"95000", "1300"}), ({"130000", "1750"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_371_CompSales1b, 371,
+            Sub(p)
+                p.Textbox1(23).Text = "1"
+                p.Textbox1(25).Text = "2"
+                p.Textbox1(201).Text = "2"
+                p.Textbox1(202).Text = "50"
+                p.Textbox1(86).Text = "5"
+            End Sub)
+        ReportRun.AssertShows(report, 110000, 0.5)
+    End Sub
+
 End Class
