@@ -143,6 +143,24 @@ Public Class MultivariateTests
     End Sub
 
     ''' <summary>
+    ''' Scaling (52) of 16 points on a line lists its 120 pairs with the column headings once a
+    ''' page, not before every pair past the first page.
+    ''' </summary>
+    <Fact>
+    Public Sub MultidimensionalScalingHeadsEachPageOnce()
+        Dim rows = Enumerable.Range(0, 16).Select(Function(i) Enumerable.Range(0, 16).Select(Function(j) CStr(Math.Abs(i - j))).ToArray()).ToArray()
+        Dim report = RunFromNavigator(rows, Function(n) n.P_052_MultidimensionalScaling, 52,
+            Sub(p)
+                p.Textbox1(1).Text = String.Join(" ", Enumerable.Range(1, 16))
+                p.Textbox1(23).Text = ""
+                p.Combobox1(5).Text = "1"
+                p.Combobox1(6).Text = "2"
+                p.Combobox1(7).Text = "2"
+            End Sub)
+        Assert.InRange(Text.RegularExpressions.Regex.Matches(report, "\['52:28'\]").Count, 1, 10)
+    End Sub
+
+    ''' <summary>
     ''' Variable selection (58) of C1 on C2 to C4: the best R-squared of one, two and three
     ''' predictors is 0.924625 (C2), 0.925809 (C2, C4) and 0.926449 (all three).
     ''' </summary>
