@@ -309,8 +309,8 @@ Namespace Reporting
             End Select
 
             StdErrText = CStr(Parms(201).Opts(0))
-            ' CDbl follows the current culture and throws if the text is not numeric.
-            PoolBase.StdErrStart = CDbl(StdErrText)
+            ' The text is parsed with MathHelper.ReadDouble, like the calls around it.
+            PoolBase.StdErrStart = MathHelper.ReadDouble(StdErrText)
 
             '**********************limits options**********************
             PoolBase.PJ.MaxIts = CInt(MathHelper.ReadDouble(Parms(49).Opts(0)))       ' Maximum Iterations
@@ -327,7 +327,7 @@ Namespace Reporting
             PoolBase.PJFin.MaxSteps = 100
             PoolBase.PJFin.MaxCycles = CInt(MathHelper.ReadDouble(Parms(200).Opts(0)))
             PoolBase.PJFin.[Stop] = MathHelper.ReadDouble(Parms(198).Opts(0))
-            PoolBase.PJFin.GradTol = CInt(MathHelper.ReadDouble(Parms(45).Opts(0)))     'Final Gradient Tolerance
+            PoolBase.PJFin.GradTol = MathHelper.ReadDouble(Parms(45).Opts(0))     'Final Gradient Tolerance
             PoolBase.PJFin.HessTol = MathHelper.ReadDouble(Parms(47).Opts(0))
             PoolBase.PJFin.MaxHits = MathHelper.ReadDouble(Parms(48).Opts(0))           'Max Hits
 

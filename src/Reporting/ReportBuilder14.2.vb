@@ -105,7 +105,7 @@ Namespace Reporting
                     If Math.Abs(_currentRow.Y) > ReportSettings.Epsilon Then
                         _model.AAPError = _model.AAPError + Math.Abs(_currentRow.Interval.Residual / _currentRow.Y)
                         _model.AAPErrorN = _model.AAPErrorN + 1
-                    ElseIf Math.Abs(_currentRow.Interval.Predicted) > 0 Then 'if the denominator in APE formula is zero..but not the estimate itself
+                    ElseIf Math.Abs(_currentRow.Interval.Predicted) > ReportSettings.Epsilon Then 'if the denominator in APE formula is zero..but not the estimate itself
                         _model.AAPError = _model.AAPError + Math.Abs(_currentRow.Interval.Residual / _currentRow.Interval.Predicted)
                         _model.AAPErrorN = _model.AAPErrorN + 1
                     Else
@@ -144,8 +144,9 @@ Namespace Reporting
                         _model.A.Resid(_model.NumNoMissResid) = _currentRow.Interval.Residual
                     End If
                 ElseIf _model.DfBetasFlag = 1 Then
-                    For _rowIndex2 = 1 To _model.NaxPlusOne
+                    For _rowIndex2 = 0 To _model.Nax
                         _rowIndex = _model.i(_rowIndex2)
+                        If _rowIndex = 0 Then _rowIndex = _model.NaxPlusOne
                         _matrixValues(CurrentAlpha, _rowIndex) = -1.7E+308
                     Next
                 End If

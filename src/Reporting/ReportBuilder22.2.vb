@@ -92,7 +92,7 @@ Partial NotInheritable Class ReportBuilder22
                 If Math.Abs(_currentObservation.Actual) > ReportSettings.Epsilon Then
                     Results.AAPError = Results.AAPError + Math.Abs(_currentObservation.Fit.Residual / _currentObservation.Actual)
                     Results.AAPErrorN = Results.AAPErrorN + 1
-                ElseIf Math.Abs(_currentObservation.Fit.Predicted) > 0 Then
+                ElseIf Math.Abs(_currentObservation.Fit.Predicted) > ReportSettings.Epsilon Then
                     Results.AAPError = Results.AAPError + Math.Abs(_currentObservation.Fit.Residual / _currentObservation.Fit.Predicted)
                     Results.AAPErrorN = Results.AAPErrorN + 1
                 Else
@@ -126,8 +126,9 @@ Partial NotInheritable Class ReportBuilder22
                     Results.A.Resid(Results.NumNoMissResid) = _currentObservation.Fit.Residual
                 End If
             ElseIf Results.DfBetasFlag = 1 Then
-                For RowIndex = 1 To Results.NAX1
+                For RowIndex = 0 To Results.NAX
                     _rowIndex = Results.i(RowIndex)
+                    If _rowIndex = 0 Then _rowIndex = Results.NAX1
                     _coefficientMatrix(AlphaIndex, _rowIndex) = -1.7E+308
                 Next
             End If

@@ -144,7 +144,7 @@ Partial Friend NotInheritable Class ReportBuilder5
 
                     _model.AAPErrorN = _model.AAPErrorN + 1
 
-                ElseIf Math.Abs(_currentRow.Diag.Predicted) > 0 Then
+                ElseIf Math.Abs(_currentRow.Diag.Predicted) > ReportSettings.Epsilon Then
 
                     _model.AAPError = _model.AAPError + Math.Abs(_currentRow.Diag.Residual / _currentRow.Diag.Predicted)
 
@@ -209,9 +209,10 @@ Partial Friend NotInheritable Class ReportBuilder5
 
             ElseIf _model.DfBetasFlag = 1 Then
 
-                For _rowIndex2 = 1 To _model.NAX1
+                For _rowIndex2 = 0 To _model.NAX
 
                     _rowIndex = _model.i(_rowIndex2)
+                    If _rowIndex = 0 Then _rowIndex = _model.NAX1
 
                     _valueGrid(_alphaIndex, _rowIndex) = -1.7E+308
 
