@@ -122,7 +122,7 @@ Partial Friend NotInheritable Class ReportBuilder22
 
         ReportPrinter.SetRulerSixTabStops(Section, CLng(7), 0.5, 2.1, 3.35, 4.6, 5.85, 7.1, 7.6, 0, 1, 1, 1, 1, 1, 1)
 
-        For _rowIndex = 0 To Results.Rob.iter - 1
+        For _rowIndex = 0 To Results.Rob.iter
 
             If LinesOnPage = 0 Then
 
