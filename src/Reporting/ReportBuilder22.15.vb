@@ -70,7 +70,7 @@ Partial Friend NotInheritable Class ReportBuilder22
                     ' The coefficient and critical value come from Results. Only the standard
                     ' error comes from AlternateResults.
                     _rowValues(3) = ValueFormatter.FormatValue(AlternateResults.Mat.SeBeta(_rowIndex), Results.Fmt(10))
-                    If Results.Mat.SeBeta(_rowIndex) > 0 Then
+                    If AlternateResults.Mat.SeBeta(_rowIndex) > 0 Then
                         _rowValues(4) = ValueFormatter.FormatValue(Results.Mat.Beta(_rowIndex) - Results.TTValue * AlternateResults.Mat.SeBeta(_rowIndex), Results.Fmt(1))
                         _rowValues(5) = ValueFormatter.FormatValue(Results.Mat.Beta(_rowIndex) + Results.TTValue * AlternateResults.Mat.SeBeta(_rowIndex), Results.Fmt(1))
                     End If
