@@ -71,6 +71,9 @@ Partial Friend NotInheritable Class ReportBuilder22
                     If (ReportSettings.PageLayout.CurrentPage + RowSpacing > ReportSettings.PageLayout.PageLimit) Then
                         LinesOnPage = 0
                     End If
+                Else
+                    ' No intercept row is printed, so the header just written serves row 1.
+                    LinesOnPage = LinesOnPage + 1
                 End If
             Else
                 '*************************************************************************************
