@@ -134,6 +134,8 @@ Partial Friend NotInheritable Class ReportBuilder23
 						End If
 						_analysis.TSum = _analysis.TSum + .Time * .Weight
 						_analysis.T0Sum = _analysis.T0Sum + .Time0 * .Weight
+						If _analysis.MaxT0 < .Time0 Then _analysis.MaxT0 = .Time0
+						If _analysis.MinT0 > .Time0 Then _analysis.MinT0 = .Time0
 						If _analysis.MaxT < .Time Then _analysis.MaxT = .Time
 						If _analysis.MinT > .Time Then _analysis.MinT = .Time
 						Select Case .Censor
@@ -151,6 +153,8 @@ Partial Friend NotInheritable Class ReportBuilder23
 								If _analysis.MinNotCensor > .Time Then _analysis.MinNotCensor = .Time
 							Case -1
 								_analysis.NOut = _analysis.NOut + 1
+								If _analysis.MaxOutlier < .Time Then _analysis.MaxOutlier = .Time
+								If _analysis.MinOutlier > .Time Then _analysis.MinOutlier = .Time
 						End Select
 					End With
 				Else
