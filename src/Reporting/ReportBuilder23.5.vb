@@ -96,7 +96,7 @@ Partial Friend NotInheritable Class ReportBuilder23
 
                         ' Check end points
                         If _linesOnPage >= ReportSettings.PageLayout.PageLimit _
-                                And _colIndex < .NumSVC Then _linesOnPage = 0
+                                And _colIndex < _analysis.Store.NumSVC Then _linesOnPage = 0
                     End If
                 End With
             End With
