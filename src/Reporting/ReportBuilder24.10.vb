@@ -152,12 +152,11 @@ Partial Friend NotInheritable Class ReportBuilder24
                 _exportFileName = StringTable.GetString(199621)
         End Select
         ReportPrinter.WriteCells(StringTable.GetString(954332), 0, ValueFormatter.FormatValue(_modelResults.DW.PosProb, _modelResults.Fmt(8)), DecimalPlaces, _exportFileName, 0, _header)
-        ' NegProb is compared with AlphaTests, while PosProb above is compared with
-        ' AlphaAssumptions.
+        ' NegProb is compared with AlphaAssumptions, as PosProb is above.
         Select Case _modelResults.DW.NegProb
             Case Is < 0.0#
                 _exportFileName = ""
-            Case Is < _modelResults.AlphaTests
+            Case Is < _modelResults.AlphaAssumptions
                 _exportFileName = StringTable.GetString(199614)
             Case Else
                 _exportFileName = StringTable.GetString(199621)
