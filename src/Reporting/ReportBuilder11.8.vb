@@ -77,8 +77,9 @@ Namespace Reporting
 						ReportPrinter.ApplyFormatting(_header, 1, 1)
 						ReportPrinter.WriteTitle2(StringTable.GetString(1166655), 0, _header)
 						ReportPrinter.ApplyTabStops(ruler, _header)
-						ReportPrinter.WriteRow(StringTable.GetString(584088), 0, "", 0, "", 0, StringTable.GetString(799926), 0, StringTable.GetString(204463), 0, "", 0, StringTable.GetString(799954), 0, _header)
-						ReportPrinter.WriteRow(StringTable.GetString(799489), 0, StringTable.GetString(797856), 0, StringTable.GetString(650404), 0, StringTable.GetString(799939), 0, StringTable.GetString(800021), 0, StringTable.GetString(799438), 0, StringTable.GetString(799963), 0, _header)
+						ReportPrinter.WriteRow(StringTable.GetString(556896), 0, StringTable.GetString(119935), 0, StringTable.GetString(1164001), 0, "", 0, "", 0, "", 0, "", 0, _header)
+						ReportPrinter.WriteRow(StringTable.GetString(556896), 0, StringTable.GetString(119935), 0, StringTable.GetString(1164016), 0, StringTable.GetString(799926), 0, StringTable.GetString(204463), 0, "", 0, StringTable.GetString(799954), 0, _header)
+						ReportPrinter.WriteRow(StringTable.GetString(799228), 0, StringTable.GetString(797856), 0, StringTable.GetString(830514), 0, StringTable.GetString(799939), 0, StringTable.GetString(800021), 0, StringTable.GetString(799438), 0, StringTable.GetString(799963), 0, _header)
 						ReportPrinter.ApplyFormatting(_header, 0, 0)
 					End If
 					' A term's sum of squares is the model sum of squares less what remains when

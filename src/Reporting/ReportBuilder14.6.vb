@@ -104,10 +104,12 @@ Partial Friend NotInheritable Class ReportBuilder14
                     Call ReportPrinter.ApplyFormatting(_document, 1, 1)
                     Call ReportPrinter.WriteTitle2(StringTable.GetString(655586) & If(Not _includeFitStats, StringTable.GetString(1163986), ""), 0, _document)
                     Call ReportPrinter.ApplyTabStops(ruler, _document)
-                    Call ReportPrinter.WriteRow(StringTable.GetString(584088), 0, "", 0, "", 0,
+                    Call ReportPrinter.WriteRow(StringTable.GetString(556896), 0, StringTable.GetString(119935), 0, StringTable.GetString(1164001), 0,
+                                                "", 0, "", 0, "", 0, "", 0, "", 0, _document)
+                    Call ReportPrinter.WriteRow(StringTable.GetString(556896), 0, StringTable.GetString(119935), 0, StringTable.GetString(1164016), 0,
                                                 StringTable.GetString(799926), 0, StringTable.GetString(204463), 0, "", 0,
                                                 StringTable.GetString(799954), 0, If(_includeFitStats, "", StringTable.GetString(797452)), 0, _document)
-                    Call ReportPrinter.WriteRow(StringTable.GetString(799489), 0, StringTable.GetString(797856), 0, StringTable.GetString(650404), 0,
+                    Call ReportPrinter.WriteRow(StringTable.GetString(799228), 0, StringTable.GetString(797856), 0, StringTable.GetString(830514), 0,
                                                 StringTable.GetString(799939), 0, StringTable.GetString(800021), 0, StringTable.GetString(799438), 0,
                                                 StringTable.GetString(799963), 0,
                                                 If(Not _includeFitStats, StringTable.GetString(37189) & ReportState.AlphaTestsStr & StringTable.GetString(920129), ""), 0, _document)

@@ -84,8 +84,8 @@ Partial Friend NotInheritable Class ReportBuilder24
 					ReportPrinter.ApplyFormatting(_header, 1, 1)
 					ReportPrinter.WriteTitle2(StringTable.GetString(1166655), 0, _header)
 					ReportPrinter.ApplyTabStops(ruler, _header)
-					ReportPrinter.WriteRow(StringTable.GetString(584088), 0, "", 0, "", 0, StringTable.GetString(799926), 0, StringTable.GetString(204463), 0, "", 0, StringTable.GetString(799954), 0, StringTable.GetString(797452), 0, _header)
-					ReportPrinter.WriteRow(StringTable.GetString(799489), 0, StringTable.GetString(797856), 0, StringTable.GetString(650404), 0, StringTable.GetString(799939), 0, StringTable.GetString(800021), 0, StringTable.GetString(799438), 0, StringTable.GetString(799963), 0, StringTable.GetString(37189) & AlphaTestsStr & StringTable.GetString(920129), 0, _header)
+					ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(799926), 0, StringTable.GetString(204463), 0, "", 0, StringTable.GetString(799954), 0, StringTable.GetString(797452), 0, _header)
+					ReportPrinter.WriteRow(StringTable.GetString(799228), 0, StringTable.GetString(797856), 0, StringTable.GetString(650404), 0, StringTable.GetString(799939), 0, StringTable.GetString(800021), 0, StringTable.GetString(799438), 0, StringTable.GetString(799963), 0, StringTable.GetString(37189) & AlphaTestsStr & StringTable.GetString(920129), 0, _header)
 					ReportPrinter.ApplyFormatting(_header, 0, 0)
 				End If
 				' The term's sum of squares is SSModel minus R2 × SST, e.g. 50 - 0.4 × 100 = 10.

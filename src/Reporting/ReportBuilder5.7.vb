@@ -129,8 +129,9 @@ Partial Friend NotInheritable Class ReportBuilder5
                     ApplyFormatting(_header, 1, 1)
                     WriteTitle2(StringTable.GetString(655586) + If(Not _isAlternate, StringTable.GetString(1163986), ""), 0, _header)
                     ApplyTabStops(TB, _header)
-                    WriteRow(StringTable.GetString(584088), 0, "", 0, "", 0, StringTable.GetString(799926), 0, StringTable.GetString(204463), 0, "", 0, "", 0, _header)
-                    WriteRow(StringTable.GetString(799489), 0, StringTable.GetString(797856), 0, StringTable.GetString(650404), 0, StringTable.GetString(799939), 0, StringTable.GetString(800021), 0, StringTable.GetString(799438), 0, StringTable.GetString(817308), 0, _header)
+                    WriteRow(StringTable.GetString(556896), 0, StringTable.GetString(119935), 0, StringTable.GetString(1164001), 0, "", 0, "", 0, "", 0, "", 0, "", 0, _header)
+                    WriteRow(StringTable.GetString(556896), 0, StringTable.GetString(119935), 0, StringTable.GetString(1164016), 0, StringTable.GetString(799926), 0, StringTable.GetString(204463), 0, "", 0, "", 0, _header)
+                    WriteRow(StringTable.GetString(799228), 0, StringTable.GetString(797856), 0, StringTable.GetString(830514), 0, StringTable.GetString(799939), 0, StringTable.GetString(800021), 0, StringTable.GetString(799438), 0, StringTable.GetString(817308), 0, _header)
                     ApplyFormatting(_header, 0, 0)
                 End If
 
