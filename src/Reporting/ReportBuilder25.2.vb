@@ -488,6 +488,7 @@ Partial Friend NotInheritable Class ReportBuilder25
         Call ParameterOptimizer.FitParameters(_settings, _panel, _matrix, _factorValues, _labels, _commentText)
         ' A non-empty ErrorMessage from the fit stops the report before any table is written.
         If Len(_settings.ErrorMessage) > 0 Then
+            _outputPath = _settings.ErrorMessage
             GoTo EndRtn
         End If
 
