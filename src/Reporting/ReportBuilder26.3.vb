@@ -54,6 +54,7 @@ Partial Friend NotInheritable Class ReportBuilder26
                     ' Indexed from 1; element 0 stays unused.
                     Dim sortedCounts(_statistics.CategoryCount) As Double
                     Dim sumOfSquares As Double
+                    Dim spareGaps As Double
                     Dim i, j, m, n As Integer
 
                     For i = 1 To _statistics.CategoryCount
@@ -61,6 +62,7 @@ Partial Friend NotInheritable Class ReportBuilder26
                     Next
 
                     ArraySorter.Sort(_statistics.CategoryCount, sortedCounts)
+                    spareGaps = _statistics.TotalCount - sortedCounts(_statistics.CategoryCount) - sortedCounts(_statistics.CategoryCount - 1) + 1
 
                     ' Each pass adds (categories left) * (smallest remaining count), then lowers
                     ' every count by that amount. Counts 1,2,4 add 3*1 = 3 and leave 0,1,3, then
@@ -75,9 +77,10 @@ Partial Friend NotInheritable Class ReportBuilder26
                     Next
 
                     ' What is left in the top slot is the largest count minus the second largest;
-                    ' if it is positive, one more run is counted, so 1,2,4 end at 6.
+                    ' if it is positive, it adds one run for each of those values, up to one more
+                    ' than the sum of all counts except the two largest, so 1,2,4 end at 7.
                     If sortedCounts(_statistics.CategoryCount) > 0 Then
-                        _statistics.MaximumRuns = _statistics.MaximumRuns + 1
+                        _statistics.MaximumRuns = _statistics.MaximumRuns + Math.Min(sortedCounts(_statistics.CategoryCount), spareGaps)
                     End If
 
                     sumOfSquares = 0
