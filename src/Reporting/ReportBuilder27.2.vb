@@ -188,6 +188,8 @@ Partial Friend NotInheritable Class ReportBuilder27
         If CurrentVarGroup > 1 And FirstGroupCount > 1 Then 'this is the main portion of the procedure
             BuildStatistics()
             ProgressReporter.DoEvents2()
+            ' Fewer than two active rows leave the analysis arrays unallocated: notes and settings only.
+            If (FirstGroupCount2 > 1) And (FirstGroupCount > 1) Then
             If FirstSectionCount > 0 Then
                 ' SectionKind is set before each call, so the same BuildReport2 runs up to three
                 ' times.
@@ -232,6 +234,7 @@ Partial Friend NotInheritable Class ReportBuilder27
                     ReportPrinter.ResolveSettings(RowStart, ReportTexts(36), 36, 56, 10, RowHeaders, SectionCount, ReportTexts, _rulers, Sections, Header)
                 End If
 
+            End If
             End If
 
         End If

@@ -231,8 +231,8 @@ Namespace Reporting
                         If _blockSizes(RowIndex) = 1 Then
                             For _columnIndex = 1 To SecondGroupCount
                                 If GroupOrder Then
-                                    _inverseMatrix(_columnIndex, 0) = _inverseMatrix(_columnIndex, 0) + _errorMatrix(_columnIndex, RowIndex)
-                                    _inverseMatrix(_columnIndex, _rowIndex) = _errorMatrix(_columnIndex, RowIndex)
+                                    _inverseMatrix(_columnIndex, 0) = _inverseMatrix(_columnIndex, 0) + _errorMatrix(_columnIndex + FirstGroupCount, RowIndex)
+                                    _inverseMatrix(_columnIndex, _rowIndex) = _errorMatrix(_columnIndex + FirstGroupCount, RowIndex)
                                 Else
                                     _betaMatrix(0, _columnIndex) = _betaMatrix(0, _columnIndex) + _errorMatrix(_columnIndex + FirstGroupCount, RowIndex)
                                     _betaMatrix(_rowIndex, _columnIndex) = _errorMatrix(_columnIndex + FirstGroupCount, RowIndex)
@@ -280,6 +280,7 @@ Namespace Reporting
             ' Index 0 of each matrix collects margins and starts at zero only because the arrays
             ' were just allocated. _columnMeans holds shares of the grand total, e.g. 6 out of 200
             ' is 0.03, so its margins sum to 1 when the grand total is positive.
+            If (FirstGroupCount2 > 1) And (FirstGroupCount > 1) Then
             For _rowIndex = 1 To FirstGroupCount2
                 For _columnIndex = 1 To FirstGroupCount
                     _scoreMatrix(0, _columnIndex) = _scoreMatrix(0, _columnIndex) + _scoreMatrix(_rowIndex, _columnIndex)
@@ -289,6 +290,7 @@ Namespace Reporting
                     _columnMeans(0, _columnIndex) = _columnMeans(0, _columnIndex) + _columnMeans(_rowIndex, _columnIndex)
                 Next _columnIndex
             Next _rowIndex
+            End If
 
         End Sub
 
