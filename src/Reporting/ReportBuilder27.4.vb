@@ -11,8 +11,10 @@ Friend NotInheritable Partial Class ReportBuilder27
             For _columnIndex = 1 To FirstGroupCount
                 ' Squared chi-square distance of row profile i from the column masses. For
                 ' example, r=0.5, c=(0.4,0.6) and row (0.3,0.2) give 0.1+0.0667=0.1667.
+                If _columnMeans(_rowIndex, 0) > 0.0# Then
                 _rowErrors(_rowIndex) = _rowErrors(_rowIndex) + (((_columnMeans(_rowIndex, _columnIndex) - (_columnMeans(_rowIndex, 0) * _columnMeans(0, _columnIndex))) ^ 2) / (_columnMeans(_rowIndex, 0) * _columnMeans(_rowIndex, 0) * _columnMeans(0, _columnIndex)))
                 _columnWeights(_columnIndex) = _columnWeights(_columnIndex) + (((_columnMeans(_rowIndex, _columnIndex) - (_columnMeans(_rowIndex, 0) * _columnMeans(0, _columnIndex))) ^ 2) / (_columnMeans(_rowIndex, 0) * _columnMeans(0, _columnIndex) * _columnMeans(0, _columnIndex)))
+                End If
             Next _columnIndex
         Next _rowIndex
 	ProgressReporter.DoEvents2()
