@@ -46,6 +46,9 @@ Partial Friend NotInheritable Class ReportBuilder11
                     ' If another _rowStep would pass PageLimit, resetting _lineCount makes the
                     ' next row start with a fresh title page.
                     If ReportSettings.PageLayout.CurrentPage + _rowStep > ReportSettings.PageLayout.PageLimit Then _lineCount = 0
+                Else
+                    ' The title page is already written, so the first predictor continues on it.
+                    _lineCount = 1
                 End If
             Else
                 _rowIndex = _regressionResult.i(_rowIndex2)

@@ -52,6 +52,9 @@ Partial Friend NotInheritable Class ReportBuilder14
                     ' Setting the count to zero makes the next row start a new title page when the
                     ' rows would pass the page limit.
                     If ReportSettings.PageLayout.CurrentPage + RowsPerPage > ReportSettings.PageLayout.PageLimit Then _linesOnPage = 0
+                Else
+                    ' The title page is already written, so the first predictor continues on it.
+                    _linesOnPage = 1
                 End If
             Else
                 _rowIndex = _model.i(_rowIndex2)

@@ -59,6 +59,9 @@ Partial Friend NotInheritable Class ReportBuilder24
                     ' Resetting the line count makes the next pass write a fresh title before the
                     ' page limit is exceeded.
                     If ReportSettings.PageLayout.CurrentPage + _rowsPerPage > ReportSettings.PageLayout.PageLimit Then _linesOnPage = 0
+                Else
+                    ' The title page is already written, so the first predictor continues on it.
+                    _linesOnPage = 1
                 End If
             Else
                 _rowIndex = _modelResults.i(LoopIndex)

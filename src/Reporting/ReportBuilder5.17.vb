@@ -77,6 +77,9 @@ Private Sub PrintResultsReport()
                     _linesOnPage = 0
                 End If
 
+            Else
+                ' The title page is already written, so the first predictor continues on it.
+                _linesOnPage = 1
             End If
         Else
             _rowIndex = _model.i(_rowIndex2)
