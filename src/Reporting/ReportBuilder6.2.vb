@@ -151,7 +151,7 @@ Partial Friend NotInheritable Class ReportBuilder6
             ' of 0 gives 1.
             _regressionModel.BT.Percentiles = CInt(_dataBlocks(137).Values(0) + 1)
             _regressionModel.BT.CL_Type = CInt(_dataBlocks(138).Values(0)) ''0 = percentile, 1=BC,2=BCA
-            _regressionModel.BT.NoInt = _regressionModel.Mdl.NoInt
+            _regressionModel.BT.NoInt = CInt(_dataBlocks(208).Values(0))
             ' The bounds 0.5 and 0.99999999 are passed with the list text. Any parse problem is
             ' picked up through the FormError check that follows.
             _regressionModel.BT.NAlphas = StringSplitter.ParseNumberList(0, CStr(_dataBlocks(160).Values(0)), _regressionModel.BT.Alpha, 0.5, 0.99999999)
@@ -196,7 +196,7 @@ Partial Friend NotInheritable Class ReportBuilder6
         ' frequency column last. With 3 numeric, 2 categorical and one frequency variable,
         ' NumXVars is 5, YPos is 6, and NumVars and FreqPos are 7.
         _regressionModel.YPos = _regressionModel.NumNXVars + _regressionModel.NumCXVars + 1
-        _regressionModel.NumVars = _regressionModel.NumNXVars + _regressionModel.NumCXVars + 1 + _regressionModel.NumFVars
+        _regressionModel.NumVars = _regressionModel.NumNXVars + _regressionModel.NumCXVars + 1 + Math.Min(_regressionModel.NumFVars, 1)
         'In this procedure NumFVars is either 0 or 1.
         If (_regressionModel.NumFVars > 1) Then
             _regressionModel.NumFVars = 1
@@ -255,7 +255,7 @@ Partial Friend NotInheritable Class ReportBuilder6
         For _termIndex = 1 To _regressionModel.NumVars
             _regressionModel.Mdl.VLab(_termIndex) = ColumnWriter.FormatFactor(_regressionModel.Mdl.Vars(_termIndex), _precision, 0)
             _regressionModel.Vt(_termIndex) = CType(_regressionModel.Mdl.Vars(_termIndex).Var.Clone(), DataTypes.ValueType)
-            If (_termIndex > _regressionModel.NumNXVars) And (_termIndex <= (_regressionModel.Mdl.NumXVars + _regressionModel.NumCXVars)) Then
+            If (_termIndex > _regressionModel.NumNXVars) And (_termIndex <= _regressionModel.Mdl.NumXVars) Then
                 _regressionModel.Vt(_termIndex).InternalType = _InternalType.TextOrNumeric
             End If
 
