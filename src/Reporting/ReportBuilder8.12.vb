@@ -37,7 +37,7 @@ Namespace Reporting
             Else
                 _defaultLabel = StringTable.GetString(165885)
             End If
-            Call ReportPrinter.WriteCells(StringTable.GetString(950035), 0, _regression.N, 0, StringTable.GetString(955138), 0, CStr(_regression.NumFMiss), 0, _document)
+            Call ReportPrinter.WriteCells(StringTable.GetString(950035), 0, _defaultLabel, 0, StringTable.GetString(955138), 0, CStr(_regression.NumFMiss), 0, _document)
             ' -1.7E+308 is the sentinel kept when no ratio can be formed: a negative MSE, a mean
             ' within Epsilon of zero, or a mean that already holds the sentinel.
             _criticalValue = -1.7E+308
