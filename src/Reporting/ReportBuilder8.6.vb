@@ -217,8 +217,8 @@ Partial Friend NotInheritable Class ReportBuilder8
                         ' The 4 / N leverage limit is only applied with more than one row.
                         If _regression.N > 1 Then
                             ' A leverage above 4 / N, such as above 0.2 when N = 20, adds a marker
-                            ' to the cell built from RStudent.
-                            If Math.Abs(_currentRow.Hat) > 4 / _regression.N And _currentRow.Hat > -1.7E+308 Then _rowValues2(4) = StringTable.GetString(193246) & _rowValues2(4)
+                            ' to the leverage cell.
+                            If Math.Abs(_currentRow.Hat) > 4 / _regression.N And _currentRow.Hat > -1.7E+308 Then _rowValues2(5) = StringTable.GetString(193246) & _rowValues2(5)
                         End If
                         _rowValues2(6) = ValueFormatter.FormatValue(_currentRow.Cook, _regression.FmtStd)
                         If Math.Abs(_currentRow.Cook) > 1 And _currentRow.Cook <> -1.7E+308 Then _rowValues2(6) = StringTable.GetString(193246) & _rowValues2(6)
@@ -492,9 +492,9 @@ Partial Friend NotInheritable Class ReportBuilder8
                     End If
             End Select
             ' A Step of 0 makes the next written row first write the report heading again. Step is
-            ' reset when the page reaches PageLimit or on the last used row, so the heading
+            ' reset when the page reaches PageLimit or on the last row of the table, so the heading
             ' repeats on each new page.
-            If ([Step] = ReportSettings.PageLayout.PageLimit) Or (_sortCount = _regression.NRowsUsed) Then [Step] = 0
+            If ([Step] = ReportSettings.PageLayout.PageLimit) Or (_sortCount = Dimension) Then [Step] = 0
         Next
         ' One blank line separates the table from the notes, or ends the section when Notes is not
         ' 1.
