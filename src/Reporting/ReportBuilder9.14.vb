@@ -60,7 +60,7 @@ Partial Friend NotInheritable Class ReportBuilder9
 		Payloads01(2) = ValueFormatter.FormatValue(Real35 * Math.Sqrt(Real23), Labels01(1))
 		Payloads01(3) = ValueFormatter.FormatValue(Real35 * Math.Sqrt(Real24), Labels01(1))
 		Payloads01(4) = ValueFormatter.FormatValue(Real35 * Math.Sqrt(Real22), Labels01(1))
-		Payloads01(5) = ValueFormatter.FormatValue(Real35 * 100 * Math.Sqrt(Real24) / Real32, Labels01(1))
+		Payloads01(5) = ValueFormatter.FormatValue(Real35 * 100 * Math.Sqrt(Real24) / Real32, Labels01(2))
 		ReportPrinter.WriteRow(Payloads01(1), 0, Payloads01(2), Number95, Payloads01(3), Number95, Payloads01(4), Number95, Payloads01(5), Number95, Payloads01(6), Number95, Payloads01(7), Number95, CurrentHeight)
 
 		Payloads01 = New Object(6) {}
