@@ -284,7 +284,7 @@ Namespace Reporting
 
                     For Number47 = Number48 To Number49
                         If Number47 Mod 1 = 0 Then
-                            NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(1069795) & Number47 & StringTable.GetString(1069822) & Number72)
+                            NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(1069795) & Number47 & StringTable.GetString(1069822) & Number45)
                             ProgressReporter.DoEvents2()
                         End If
                         MatrixInversion.SignedPivotInverse(Number47, Number71, Matrix04, Indices21)
