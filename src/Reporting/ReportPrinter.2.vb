@@ -358,7 +358,7 @@ Partial Module ReportPrinter
 		End If
 		
 		
-		ReportSettings.EditorHost.textControl1.Selection.ParagraphFormat.Alignment = TXTextControl.HorizontalAlignment.Right
+		ReportSettings.EditorHost.textControl1.Selection.ParagraphFormat.Alignment = TXTextControl.HorizontalAlignment.Left
 		
 		k = g.Trim
 		j = Right(k, 7)
