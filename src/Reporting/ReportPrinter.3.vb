@@ -10,7 +10,7 @@ Partial Module ReportPrinter
         ' last value gets string 327846 instead of 327389.
         For i = 1 To last - 1
             line = FormatValue(values(i), kinds(i)) & StringTable.GetString(327389)
-            AppendStyledText(line, kinds(i), True)
+            AppendStyledText(line, kinds(i), False)
         Next
         line = FormatValue(values(last), kinds(last)) & StringTable.GetString(327846)
         AppendStyledText(line, kinds(last), True)
