@@ -181,6 +181,8 @@ Partial Module ReportPrinter
                 StrWidth = Gx.MeasureString(STitle, Fx).Width
             Loop Until StrWidth >= Q
             STitle = STitle + vbTab
+            Fx.Dispose()
+            Gx.Dispose()
         End If
 
         'put the line in the text..
