@@ -161,6 +161,12 @@ Partial Module ReportPrinter
 				Else
 					current = candidate
 				End If
+			Else
+				line(2) = current
+				WriteCells(line(1), 0, line(2), 0, state)
+				line(1) = ""
+				current = Space(11) & words(index)
+				If index < wordCount Then current &= separator
 			End If
 			If index = wordCount Then
 				line(2) = current
