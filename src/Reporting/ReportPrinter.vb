@@ -170,6 +170,7 @@ Partial Module ReportPrinter
                     ElseIf (26 <= titleFont.Size) Then
                         ReportSettings.PageLayout.LinesPerUnit = ReportSettings.PageLayout.LinesPerUnit * ((titleFont.Size - 4) / titleFont.Size)
                     End If
+                    titleFont.Dispose()
                     ' One line is held back from the computed capacity, then the configured extra
                     ' lines are added.
                     ReportSettings.PageLayout.PageLimit = usableHeight * ReportSettings.PageLayout.LinesPerUnit - 1
