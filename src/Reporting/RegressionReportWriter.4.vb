@@ -238,6 +238,7 @@ Partial Friend NotInheritable Class RegressionReportWriter
 			FitModel(d, _primaryModel, _dataRows, _panelForm)
 			' e is passed ByRef, so the caller receives the refitted best model.
 			e = CType(_primaryModel.Clone, FENBEFEN.NBSubModelType)
+			e.LLBest = LL0
 			d.Iterations = e.Iterations
 			d.LogLike = e.LogLike
 			If d.LogLike0 < d.LogLikeMax Then

@@ -247,6 +247,7 @@ Namespace Reporting
                 _secondarySubModel = CType(_tertiarySubModel.Clone(), FENBEFEN.PRSubModelType)
                 Call ModelFitter.Fit(_model, _secondarySubModel, Rows, _panelForm)
                 _subModel = CType(_secondarySubModel.Clone(), FENBEFEN.PRSubModelType)
+                _subModel.LLBest = _confidenceLevel
 
                 _model.Iterations2 = _subModel.Iterations
                 _model.Lower = _subModel.LogLike
