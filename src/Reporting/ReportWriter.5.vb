@@ -136,7 +136,7 @@ Partial Friend NotInheritable Class ReportWriter
 									CellWriter.AddWeighted(Root, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
 								Case 7
 									If .Steps = 0 And .Rank = 0 And .Flags = 0 Then
-										value = .Tolerance * _model.Minimum
+										If .Tolerance <> -1.7E+308 Then value = .Tolerance * _model.Minimum Else value = -1.7E+308
 										CellWriter.AddWeighted(value, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
 									Else
 										value = -1.7E+308
