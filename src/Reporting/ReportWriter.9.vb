@@ -68,12 +68,14 @@ Partial Friend NotInheritable Class ReportWriter
                     _improvementRatio = Math.Abs(_model.Variance - _model.ModelType.Terms(TermIndex).LogLike) / Math.Abs(_model.Sigma - _model.Variance)
                 Else
                     ' A term whose log-likelihood does not exceed Variance gets -1.7E+308 instead
-                    ' of a ratio, and columns 5 and 6 are still derived from that value.
+                    ' of a ratio, and columns 5 and 6 are left empty.
                     _improvementRatio = -1.7E+308
                 End If
                 RowValues((4)) = ValueFormatter.FormatValue(_improvementRatio, _formatStrings(13))
-                RowValues((5)) = ValueFormatter.FormatValue(_model.Maximum - _improvementRatio, _formatStrings(13))
-                RowValues((6)) = ValueFormatter.FormatValue(1 - _improvementRatio, _formatStrings(13))
+                If _improvementRatio <> -1.7E+308 Then
+                    RowValues((5)) = ValueFormatter.FormatValue(_model.Maximum - _improvementRatio, _formatStrings(13))
+                    RowValues((6)) = ValueFormatter.FormatValue(1 - _improvementRatio, _formatStrings(13))
+                End If
             End If
             ' A label longer than Levels takes its own line, and the numbers follow on the next
             ' line.
