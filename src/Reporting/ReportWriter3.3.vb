@@ -400,6 +400,13 @@ Partial Module ReportWriter3
                     HKCLU(KM.G, K) = -1.7E+308
                 End If
             Next K
+        Else
+            For K = 1 To N
+                HK(KM.G, K) = -1.7E+308
+                HKV(KM.G, K) = -1.7E+308
+                HKCLL(KM.G, K) = -1.7E+308
+                HKCLU(KM.G, K) = -1.7E+308
+            Next K
         End If
 
     End Sub
@@ -412,6 +419,7 @@ Partial Module ReportWriter3
         Dim LastCensor As Integer
         Dim Lasttime As Double
         Dim Lasttime0 As Double
+        Dim T As Integer
         Dim SIndex() As Integer
         Dim NewArr() As ChartTypes.KMRowType
         Dim UTime(N) As Double
@@ -473,6 +481,7 @@ Partial Module ReportWriter3
             For J = 1 To N
                 'I is the row to be compared
                 I = SIndex(J)
+                T = FindTiedRow(NewArr, NM, kmArr(I))
                 With kmArr(I)
                     If J = 1 Then
                         'Save the first observation
@@ -483,6 +492,9 @@ Partial Module ReportWriter3
                         Lasttime = .Time
                         Lasttime0 = .Time0
                         LastCensor = .Censor
+                    ElseIf T > 0 Then
+                        'Same time, entry time and censoring type as a row already saved
+                        NewArr(T).Count = NewArr(T).Count + kmArr(I).Count
                     ElseIf .Time = Lasttime And .Time0 = Lasttime0 Then
                         'If Same time
                         If LastCensor = .Censor Then
@@ -519,6 +531,16 @@ Partial Module ReportWriter3
         ComputeSurvival(N, KM, kmArr)
 
     End Sub
+
+    Private Function FindTiedRow(ByRef NewArr() As ChartTypes.KMRowType, ByVal NM As Integer, ByVal Row As ChartTypes.KMRowType) As Integer
+        Dim K As Integer = NM
+        Do While K >= 1
+            If NewArr(K).Time <> Row.Time Then Exit Do
+            If NewArr(K).Time0 = Row.Time0 And NewArr(K).Censor = Row.Censor Then Return K
+            K = K - 1
+        Loop
+        Return 0
+    End Function
 
     Public Sub ComputeGroupStats(ByRef KM As ChartTypes.KMType, ByRef kmArr() As ChartTypes.KMRowType, ByRef Form As FENBEFEN.PanelFrm)
         Dim Censor As Integer
