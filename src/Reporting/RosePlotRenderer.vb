@@ -2017,6 +2017,7 @@ Namespace Reporting
                 ' GDI+ measures startAngle and sweepAngle in degrees, clockwise from the positive
                 ' x axis.
                 gr.FillPie(brush, pieLeft, pieTop, pieSize, pieSize, startAngle, sweepAngle)
+                brush.Dispose()
             End If
 
             If plot.ShowInteriorObjectsBorders Then
@@ -2134,6 +2135,7 @@ Namespace Reporting
                 cf6967735e368699cbe7eddb67a8d018b(startAngle, sweepAngle, radius, baseRadius, centerX, centerY, fillPoints)
 
                 gr.FillPolygon(brush, fillPoints)
+                brush.Dispose()
             End If
 
             Dim pen As System.Drawing.Pen
@@ -2419,12 +2421,11 @@ Namespace Reporting
                     pen = New System.Drawing.Pen(brush, lineWidth)
                     PlotWriter2.cf34e0ef2a26ead3ec2a22125dd26da3b(plot.MagnitudeCircles.Group(0).Style.Pattern.PatternChoice, pen)
                     gr.DrawEllipse(pen, bounds)
+                    brush.Dispose()
+                    pen.Dispose()
                 End If
 
             Next
-
-            brush.Dispose()
-            pen.Dispose()
 
         End Sub
 
@@ -2495,10 +2496,9 @@ Namespace Reporting
                 PlotWriter2.c4e13d6decdcfbc2f39f42c0bdf866dbf(0, plot.RadialAxesLine.Group(0).Style.BeginArrow, pen)
                 PlotWriter2.c4e13d6decdcfbc2f39f42c0bdf866dbf(1, plot.RadialAxesLine.Group(0).Style.EndArrow, pen)
                 gr.DrawLine(pen, startX, startY, endX, endY)
+                brush.Dispose()
+                pen.Dispose()
             Next
-
-            brush.Dispose()
-            pen.Dispose()
 
         End Sub
 
@@ -2588,11 +2588,10 @@ Namespace Reporting
                 pen = New System.Drawing.Pen(brush, lineWidth)
 
                 gr.DrawLine(pen, innerX, innerY, outerX, outerY)
+                brush.Dispose()
+                pen.Dispose()
 
             Next
-
-            brush.Dispose()
-            pen.Dispose()
 
         End Sub
 
@@ -2676,12 +2675,11 @@ Namespace Reporting
                     pen = New System.Drawing.Pen(brush, lineWidth)
 
                     gr.DrawLine(pen, innerX, innerY, outerX, outerY)
+                    brush.Dispose()
+                    pen.Dispose()
 
                 Next
             Next
-
-            brush.Dispose()
-            pen.Dispose()
 
         End Sub
 
@@ -3245,7 +3243,7 @@ Namespace Reporting
             ElseIf normalized < 240 Then
                 offset = textHeight / (padB + 1)
             ElseIf normalized < 255 Then
-                offset = textWidth / (widthDivisor + 1)
+                offset = textHeight / (widthDivisor + 1)
             ElseIf normalized < 270 Then
                 offset = textHeight / heightDivisor
             ElseIf normalized < 285 Then
@@ -3293,7 +3291,7 @@ Namespace Reporting
             diameter = radius + radius
 
             left = startX - radius
-            top = endX - radius
+            top = startY - radius
 
             fill.Bounds.Height = diameter + lineWidth
             fill.Bounds.Width = diameter + lineWidth
