@@ -31,6 +31,9 @@ Partial Module RoseStatistics
             axis.GridMinor.Color = CInt(cells(minorStyleCell).Values(0))
             axis.GridMinor.Width = CInt(cells(minorStyleCell).Values(1))
         End If
+        If minorActiveCell > 0 Then
+            axis.GridMinor.Active = CInt(cells(minorActiveCell).Values(0))
+        End If
     End Sub
     Public Sub RunPlotStage(ByRef stage As Integer, ByRef plot As ScatterPlots.ScatterPlotType, ByRef target As Integer, ByRef symbols() As ScatterPlots.SymType, ByRef labelFont As ScatterPlots.FontType, ByRef fontHandle As Integer, ByRef pageTitle As String, ByRef subsets As ScatterPlots.SPSubsType)
         ' This subroutine performs one stage of the plot setup.
@@ -329,7 +332,7 @@ Partial Module RoseStatistics
                 halfWidth = 3.14159265358979 / rose.NumPetals
                 sliceWidth = halfWidth / rose.NumGroups * 2
                 For k = 1 To rose.NumPetals
-                    startAngle = petals(1, k).Radian - halfWidth - sliceWidth
+                    startAngle = petals(1, k).Radian - halfWidth
                     For grp = 1 To rose.NumGroups
                         ' Slice length is count / MaxPGCount of RoseRadius.
                         radius = petals(grp, k).Count * radiusStep
