@@ -54,7 +54,7 @@ Module RowPredictor
          ' Past the last fitted row, the last residual decays geometrically. Example: rho 0.5,
          ' LastRow 100 and row 102 give Yhat + 0.25*LastResid.
          If System.Math.Abs(rowNum) > model.CO.LastRow Then
-               rec.Pred.Yhat = rec.Pred.Yhat + System.Math.Pow(System.Math.Abs(model.CO.Rho), (System.Math.Abs(rowNum) - model.CO.LastRow)) * model.CO.LastResid
+               rec.Pred.Yhat = rec.Pred.Yhat + System.Math.Pow(model.CO.Rho, (System.Math.Abs(rowNum) - model.CO.LastRow)) * model.CO.LastResid
          End If
          rec.Pred.MeanLimits.Value = rec.Pred.Yhat
          rec.Pred.PredLimits.Value = rec.Pred.Yhat
