@@ -107,9 +107,9 @@ Partial Friend NotInheritable Class SampleStatistics
                 If Setting17 > 0 And TitleStyle = 2 Then
                     If _rawValues(Factors(RowIndex).Var.VarNo) = -1.7E+308 Then
                         For ColumnIndex = 1 To _itemCount
-                            ' Only pairs of distinct variables that are both missing in this row
-                            ' receive the InverseMatrix term; the diagonal is left alone.
-                            If Not (RowIndex = ColumnIndex) And _rawValues(Factors(ColumnIndex).Var.VarNo) = -1.7E+308 Then
+                            ' Only pairs of variables that are both missing in this row
+                            ' receive the InverseMatrix term, the diagonal included.
+                            If _rawValues(Factors(ColumnIndex).Var.VarNo) = -1.7E+308 Then
                                 CovarianceMatrix(RowIndex, ColumnIndex) += InverseMatrix(RowIndex, ColumnIndex)
                             End If
                         Next ColumnIndex
