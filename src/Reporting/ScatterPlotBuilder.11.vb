@@ -52,7 +52,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         _leftEdge = NormalDistribution.Scale(-Eta, SecondSample.Threshold)
         _rightEdge = NormalDistribution.Scale(Lambda, SecondSample.Threshold)
 
-        Slope = Math.Abs(_leftEdge - _rightEdge)
+        Slope = Math.Max(_leftEdge, _rightEdge)
         Epsilon = Math.Abs(NormalDistribution.Difference(_currentValue, SecondSample.Threshold))
 
         ' Cells are 1-based, so index 0 stays unused.
