@@ -60,7 +60,7 @@ Private Sub BuildScatterPlot()
     ArrPt(2).F = 1
     ArrPt(2).X = 2
     ArrPt(2).Y = _columns(1).Values(2).Mean
-    ArrPt(2).Group = 2
+    ArrPt(2).Group = 1
 
     ArrPt(3).Text = ColumnWriter.FormatFactor(_factors(1), _variableLabels, 0)
     ArrPt(3).W = 1
@@ -74,7 +74,7 @@ Private Sub BuildScatterPlot()
     ArrPt(4).F = 1
     ArrPt(4).X = 2
     ArrPt(4).Y = _columns(2).Values(2).Mean
-    ArrPt(4).Group = 1
+    ArrPt(4).Group = 2
 
     'Do plot section
     _sectionCount = 0
