@@ -70,6 +70,14 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         ReportSettings.PageLayout.OutputWidth = 100
         Chi = GridCells(25).ParagraphValues(0)
 
+        ' A value of 1 in cell 9 maps to offset 0, and any other value maps to 2.
+        Offset2 = GridCells(9).ParagraphValues(0)
+        If Offset2 = 1 Then
+            Offset2 = 0
+        Else
+            Offset2 = 2
+        End If
+
         FileName = ValueFormatter.GetOptionText(GridCells(19).ParagraphValues(0), Offset2)
 
         VariableName = ValueFormatter.GetOptionText(GridCells(20).ParagraphValues(0), Offset2)
@@ -154,14 +162,6 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
 
         'Data ----------------------------------------------------------------------
         PageIndex = CellWriter.GetCount()
-
-        ' A value of 1 in cell 9 maps to offset 0, and any other value maps to 2.
-        Offset2 = GridCells(9).ParagraphValues(0)
-        If Offset2 = 1 Then
-            Offset2 = 0
-        Else
-            Offset2 = 2
-        End If
 
         'Confidence Limits
         ConfidenceLevel = 1.0# - MathHelper.ReadDouble(GridCells(8).ParagraphValues(0)) / 100
