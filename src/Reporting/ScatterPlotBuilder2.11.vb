@@ -79,6 +79,8 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
                         If Gamma * YScale / XOffset < 300.0# Then
                             XMax = XOffset * Math.Exp(Gamma * YScale / XOffset)
                             _rowValues(7) = XMax
+                        Else
+                            XMax = 0.0#
                         End If
                         XMin = XMax
                     End If
