@@ -174,7 +174,7 @@ Namespace Reporting
                                 End If
                             Else
                                 Predictions(EndRow) = -1.7E+308
-                                Residuals(EndRow) = -1.7E+308
+                                If CensorSettings.IntervalVar > 0 Then Residuals(EndRow) = -1.7E+308
                             End If
                         End If
 
