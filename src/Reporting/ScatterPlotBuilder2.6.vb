@@ -79,7 +79,7 @@ Namespace Reporting
 			' 100, Max 200 and 5 points give a step of 25 and stresses 100, 125, 150, 175, 200.
 			Ratio = (CensorSettings.MaxStress - CensorSettings.MinStress) / (Iterations - 1)
 			_pointIndex = 0
-			For RowIndex = 1 To CensorSettings.NumPercentiles
+			For RowIndex = 1 To NS.NumGroups
 				Tolerance = CensorSettings.MinStress - Ratio
 				For LastIndex = 1 To Iterations
 					Tolerance = Tolerance + Ratio
