@@ -258,7 +258,7 @@ Module ScatterPlotReport2
 				Else
 					.Calibration.Proportion1 = 0.0
 				End If
-				If .Calibration.RowTotal2 > 0.0 Then
+				If .Calibration.ColTotal1 > 0.0 Then
 					.Calibration.Proportion2 = .Calibration.ColTotal1 / .Calibration.Count
 				Else
 					.Calibration.Proportion2 = 0.0
