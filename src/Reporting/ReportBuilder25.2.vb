@@ -159,7 +159,7 @@ Partial Friend NotInheritable Class ReportBuilder25
         _passCount = _endIndex + _startIndex + _iterationLimit
 
         _fitOrder = 30
-        ReDim _settings.Betas(_fitOrder)
+        ReDim _settings.Betas(_fitOrder + 1)
 
         _dataLength = 0
         ' Each parameter group takes four consecutive format cells: group number at bucket-1,

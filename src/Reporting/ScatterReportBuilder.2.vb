@@ -159,7 +159,7 @@ Namespace Reporting
             FirstColumn = ErrorCode + GroupSize + LastColumn
 
             PrintLayoutFlag = 30
-            ReDim ChartDataSource.Alphas(PrintLayoutFlag)
+            ReDim ChartDataSource.Alphas(PrintLayoutFlag + 1)
             CurrentPage = 0
 
             ' Each parameter group takes four consecutive items: ItemCount-1 is the group,
