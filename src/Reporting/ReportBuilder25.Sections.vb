@@ -188,7 +188,7 @@ Partial Friend NotInheritable Class ReportBuilder25
             If _iterationLimit > 0 Then
                 ' Either limit equal to -1.7E+308 leaves the ratio cell blank instead of dividing
                 ' by it.
-                If (_minDeviation = -1.7E+308) Or (_maxDeviation = -1.7E+308) Then
+                If (_minDeviation = -1.7E+308) Or (_maxDeviation = -1.7E+308) Or (_minDeviation + _maxDeviation = 0) Then
                     CellWriter.RsetCell("", Math.Abs(_settings.Weights(_sectionIndex)), _iterationLimit)
                 Else
                     ' Ratio is upper over the sum, e.g. lower 2 and upper 6 give 6 / 8 = 0.75.
