@@ -895,10 +895,10 @@ Module SectionReports
                         If probLB < options.Alpha Then
                            cells(5) = cells(5) & StringTable.GetString(193246)
                         End If
-                        If probGG < options.Alpha Then
+                        If probGG >= 0 And probGG < options.Alpha Then
                            cells(6) = cells(6) & StringTable.GetString(193246)
                         End If
-                        If probHF < options.Alpha Then
+                        If probHF >= 0 And probHF < options.Alpha Then
                            cells(7) = cells(7) & StringTable.GetString(193246)
                         End If
                      End If
