@@ -198,12 +198,27 @@ Module SeriesBuilder
                 Exit Function
             End If
             MathHelper.ParseNumber(Start, StartNum, ErrCode)
+            If ErrCode = 1 Then
+                MErrMsg = StringTable.GetString(558355) &
+                    Start & StringTable.GetString(558382) & Txt2
+                Exit Function
+            End If
             MathHelper.ParseNumber(Stop1, EndNum, ErrCode)
+            If ErrCode = 1 Then
+                MErrMsg = StringTable.GetString(558355) &
+                    Stop1 & StringTable.GetString(558382) & Txt2
+                Exit Function
+            End If
             If (EndNum = StartNum) Then
                 MErrMsg = StringTable.GetString(558176) & Txt2
                 Exit Function
             End If
             MathHelper.ParseNumber(StepText, StepNum, ErrCode)
+            If ErrCode = 1 Then
+                MErrMsg = StringTable.GetString(558355) &
+                    StepText & StringTable.GetString(558382) & Txt2
+                Exit Function
+            End If
 
             ' Order and step sign are normalised, so a descending range yields the same ascending
             ' values.
