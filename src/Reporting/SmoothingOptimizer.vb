@@ -91,8 +91,8 @@ Module SmoothingOptimizer
         ' Multiplicative factors are scaled to add up to ND, i.e. to average 1. Additive offsets
         ' are left as averaged.
         If Instructions = 1 Then
-            v = ND / v
             If v <> 0.0# Then
+                v = ND / v
                 For TotalNum = 1 To ND
                     Seasonal(TotalNum) = Seasonal(TotalNum) * v
                 Next TotalNum
@@ -137,7 +137,7 @@ Module SmoothingOptimizer
 
         '*   Smooth data values.
         Theta1 = theta(1)
-        Theta2 = theta(2)
+        If ND >= 2 Then Theta2 = theta(2)
         If ND > 2 Then Theta3 = theta(3)
 
         For i = 1 To ND
@@ -369,9 +369,9 @@ Module SmoothingOptimizer
                 End If
 
                 If Iterations >= MaxIter Then
-                    Alpha = Vtet(1, 1)
-                    If ND >= 2 Then Beta = Vtet(1, 2)
-                    If ND >= 3 Then Gamma = Vtet(1, 3)
+                    Alpha = Vtet(k, 1)
+                    If ND >= 2 Then Beta = Vtet(k, 2)
+                    If ND >= 3 Then Gamma = Vtet(k, 3)
                     Exit Sub
                 End If
 
