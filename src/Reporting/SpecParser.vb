@@ -903,7 +903,7 @@ Module SpecParser
 		J = 1
 		For I = 2 To (NumNums - 1)
 			If (FoundArray(I) = 0) Then
-				If (RangeArray(J - 1) <> 0) Then
+				If (RangeArray(J) <> 0) Then
 					J += 1
 					RangeArray(J) = FoundArray(I)
 				End If
