@@ -85,7 +85,8 @@ Partial Friend NotInheritable Class SpectrumReport
 		' Running sum of squared _highValues weights; after the square root, entry h is the h-step
 		' error scale.
 		For CurrentPage = 1 To lagCount
-			_splineValues(CurrentPage) = _splineValues(CurrentPage - 1) + _stepSize * _highValues(CurrentPage) * _highValues(CurrentPage)
+			_splineValues(CurrentPage) = _splineValues(CurrentPage - 1)
+			If CurrentPage > 1 Then _splineValues(CurrentPage) += _stepSize * _highValues(CurrentPage - 1) * _highValues(CurrentPage - 1)
 		Next
 		ProgressReporter.DoEvents2()
 		For CurrentPage = 1 To lagCount
