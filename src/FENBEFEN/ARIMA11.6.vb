@@ -103,11 +103,6 @@ Partial Public NotInheritable Class ARIMA11
 
             Reporting.ProgressReporter.DoEvents2()
 
-            If (Criterion = -100) Then
-                SetDefaultError()
-                Exit Sub
-            End If
-
             Select Case CodeGroup
                 Case 1
                     CoefficientsA(SectionOneIndex) = _confidenceLevel
@@ -119,6 +114,11 @@ Partial Public NotInheritable Class ARIMA11
                     CoefficientsD(SectionOneIndex) = _confidenceLevel
 
             End Select 'do select phi (4) fill in score row
+
+            If (Criterion = -100) Then
+                SetDefaultError()
+                Exit Sub
+            End If
 
             For Index = 1 To StateSize
                 ' Forward difference: the change between ArCoefficients and the Estimates from the

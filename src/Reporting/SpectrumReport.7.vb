@@ -29,12 +29,6 @@ Partial Friend NotInheritable Class SpectrumReport
             End Select
             Call ArimaLikelihood.EvaluateSumOfSquares(_trialValues, _extendedSeries, _backwardSeries, _capacitanceValues, _admittanceValues, _filterCoefficientsB, _conductanceValues, _groupCount, _maxIterations, _sampleCount, _columnCount, _iterationLimit, _fixedCount, _midCount, _lowCount, _highCount, _lambda)
             ProgressReporter.DoEvents2()
-            ' A _lambda of -100 from the evaluation aborts the build, and the matrices stay
-            ' incomplete.
-            If _lambda = -100 Then
-                Call SetErrorMessage()
-                Exit Sub
-            End If
             ' The nudged value is put back before the next parameter, so each row reflects a
             ' change to one parameter only.
             Select Case _segmentIndex
@@ -47,6 +41,12 @@ Partial Friend NotInheritable Class SpectrumReport
                 Case Else
                     _conductanceValues(_pointIndex) = _tempValue
             End Select
+            ' A _lambda of -100 from the evaluation aborts the build, and the matrices stay
+            ' incomplete.
+            If _lambda = -100 Then
+                Call SetErrorMessage()
+                Exit Sub
+            End If
             For ColumnIndex = 1 To _columnCount
                 ' Dividing the change in residuals by the step gives the slope; a zero
                 ' _anchorValue would divide by zero.
