@@ -156,19 +156,18 @@ Partial Friend NotInheritable Class StateFlagger
             _flagSet.Flag20 = 1
         End If
         ' Flag21, Flag22 and Flag23 cut across all the ranges above. Flag21 tests 001, 004 and
-        ' 006, Flag22 tests 002, 005 and 007, and Flag23 tests 003 and 008. Their sets overlap
-        ' (Count074 and Count146 appear in both Flag21 and Flag22), so one count can raise more
-        ' than one of these three flags.
+        ' 006, Flag22 tests 002, 005 and 007, and Flag23 tests 003 and 008. Their sets do not
+        ' overlap, so one count raises at most one of these three flags.
         If (_flagSet.Count030 Or _flagSet.Count031 Or _flagSet.Count032 Or _flagSet.Count033 Or _flagSet.Count034 Or _flagSet.Count035 Or
             _flagSet.Count036 Or _flagSet.Count037 Or _flagSet.Count038 Or _flagSet.Count039 Or _flagSet.Count040 Or _flagSet.Count041 Or
             _flagSet.Count042 Or _flagSet.Count043 Or _flagSet.Count049 Or _flagSet.Count050 Or _flagSet.Count051 Or _flagSet.Count063 Or
-            _flagSet.Count064 Or _flagSet.Count065 Or _flagSet.Count072 Or _flagSet.Count073 Or _flagSet.Count074 Or _flagSet.Count079 Or
+            _flagSet.Count064 Or _flagSet.Count065 Or _flagSet.Count071 Or _flagSet.Count072 Or _flagSet.Count073 Or _flagSet.Count079 Or
             _flagSet.Count080 Or _flagSet.Count081 Or _flagSet.Count087 Or _flagSet.Count088 Or _flagSet.Count089 Or _flagSet.Count095 Or
             _flagSet.Count096 Or _flagSet.Count097 Or _flagSet.Count098 Or _flagSet.Count099 Or _flagSet.Count099 Or _flagSet.Count100 Or
             _flagSet.Count101 Or _flagSet.Count102 Or _flagSet.Count103 Or _flagSet.Count104 Or _flagSet.Count105 Or _flagSet.Count106 Or
             _flagSet.Count107 Or _flagSet.Count108 Or _flagSet.Count109 Or _flagSet.Count110 Or _flagSet.Count111 Or _flagSet.Count112 Or
             _flagSet.Count118 Or _flagSet.Count119 Or _flagSet.Count120 Or _flagSet.Count135 Or _flagSet.Count136 Or _flagSet.Count137 Or
-            _flagSet.Count144 Or _flagSet.Count145 Or _flagSet.Count146 Or _flagSet.Count151 Or _flagSet.Count152 Or _flagSet.Count143 Or
+            _flagSet.Count144 Or _flagSet.Count145 Or _flagSet.Count151 Or _flagSet.Count152 Or _flagSet.Count143 Or
             _flagSet.Count153 Or _flagSet.Count159 Or _flagSet.Count160 Or _flagSet.Count161 Or _flagSet.Count009 Or _flagSet.Count010 Or
             _flagSet.Count011 Or _flagSet.Count012 Or _flagSet.Count013 Or _flagSet.Count014 Or _flagSet.Count015 Or _flagSet.Count001 Or
             _flagSet.Count004 Or _flagSet.Count006) <> 0 Then
@@ -186,7 +185,7 @@ Partial Friend NotInheritable Class StateFlagger
             _flagSet.Flag22 = 1
         End If
         If (_flagSet.Count047 Or _flagSet.Count048 Or _flagSet.Count055 Or _flagSet.Count056 Or _flagSet.Count060 Or _flagSet.Count061 Or
-            _flagSet.Count062 Or _flagSet.Count069 Or _flagSet.Count070 Or _flagSet.Count071 Or _flagSet.Count077 Or _flagSet.Count078 Or
+            _flagSet.Count062 Or _flagSet.Count069 Or _flagSet.Count070 Or _flagSet.Count077 Or _flagSet.Count078 Or
             _flagSet.Count085 Or _flagSet.Count086 Or _flagSet.Count093 Or _flagSet.Count094 Or _flagSet.Count116 Or _flagSet.Count117 Or
             _flagSet.Count124 Or _flagSet.Count125 Or _flagSet.Count127 Or _flagSet.Count128 Or _flagSet.Count130 Or _flagSet.Count131 Or
             _flagSet.Count133 Or _flagSet.Count134 Or _flagSet.Count141 Or _flagSet.Count142 Or _flagSet.Count149 Or _flagSet.Count150 Or
