@@ -88,10 +88,10 @@ Module StemLeafPlot
 		' With a half depth such as 3.5, this averages data(3) and data(4). With a whole depth,
 		' the same element is read twice.
 		lowerQuartile = (data(CInt(Int(quartilePos))) + data(CInt(Int(quartilePos + 0.5)))) / 2
-		roundedPos = CInt(quartilePos)
+		roundedPos = CInt(Int(quartilePos + 0.5))
 
 		upperQuartile = data(dataCount - pos + 1)
-		' When CInt rounds the depth up, the upper hinge is also the mean of two neighbours.
+		' When the depth rounds up, the upper hinge is also the mean of two neighbours.
 		' Example: for n = 11, 3.5 becomes 4, giving (data(9) + data(8)) / 2.
 		If pos <> roundedPos Then upperQuartile = (upperQuartile + data(dataCount - pos)) / 2
 		lowerFence = lowerQuartile - plot.FenceMultiplier * (upperQuartile - lowerQuartile)
@@ -649,7 +649,7 @@ Module StemLeafPlot
 		quartilePos = Int((dataCount + 1) / 2.0F + 1.0F) / 2.0F
 		pos = CInt(Int(quartilePos))
 		lowerQuartile = (data(CInt(Int(quartilePos))) + data(CInt(Int(quartilePos + 0.5)))) / 2
-		roundedPos = CInt(quartilePos)
+		roundedPos = CInt(Int(quartilePos + 0.5))
 
 		upperQuartile = data(dataCount - pos + 1)
 		If pos <> roundedPos Then upperQuartile = (upperQuartile + data(dataCount - pos)) / 2
