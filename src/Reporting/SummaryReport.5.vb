@@ -47,10 +47,10 @@ Partial Friend NotInheritable Class SummaryReport
 		Bias = SampleSize - Marker
 
 		' A negative Bias leaves no degrees of freedom, so every derived value is set to
-		' -1.7E+308, close to Double.MinValue. Margin is not reset here and keeps its earlier
-		' value.
+		' -1.7E+308, close to Double.MinValue. Margin is reset to the same value.
 		If Bias < 0 Then
 			Bias = -1.7E+308
+			Margin = -1.7E+308
 			Gain = -1.7E+308
 			Threshold = -1.7E+308
 			Tolerance = -1.7E+308
