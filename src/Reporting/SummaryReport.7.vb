@@ -39,13 +39,13 @@ Namespace Reporting
                 ' fills only columns 1 and 2, never shows values left over from the previous row.
                 ReDim _rowValues(6)
                 _rowValues(1) = _caseRecords(_factorIndex).Values(Delay)
-                _rowValues(2) = _caseRecords(LastRow).Values(Delay)
+                _rowValues(2) = _caseRecords(0).Values(Delay)
                 ' Row 0 has no deviations or counts, so those cells stay empty.
                 If Delay > 0 Then
                     _rowValues(3) = ValueFormatter.FormatValue(_caseRecords(_factorIndex).Deviations(Delay), _columnFormats(1))
                     _rowValues(4) = ValueFormatter.FormatValue(_caseRecords(0).Deviations(Delay), _columnFormats(1))
                     _rowValues(5) = _caseRecords(_factorIndex).Counts(Delay)
-                    _rowValues(6) = _caseRecords(LastRow).Counts(Delay)
+                    _rowValues(6) = _caseRecords(0).Counts(Delay)
                 End If
 
                 Call ReportPrinter.WriteRow(_rowLabels(Delay), 0, _rowValues(1), Capacity, _rowValues(2), Capacity, _
