@@ -312,6 +312,7 @@ Module SummaryStatistics
         state.Summary.Minimum = -1.7E+308  'Minimum
         state.Summary.Maximum = -1.7E+308  'Maximum
         state.Summary.CoefError = -1.7E+308  'Coffecient of Error -ME
+        state.Summary.OverallRate = -1.7E+308
 
         ReDim rates(state.ColumnCount)
 
@@ -393,7 +394,7 @@ Module SummaryStatistics
                     options.DateVar.Row = rowNo
                     strP = CellWriter.ReadString(options.DateVar)
                     If Not (options.DateVar.IsMissing) Then
-                        If (options.UseLowerDate = 1) Or (options.UseUpperDate = 1) Then
+                        If (options.UseLowerDate = 1) Or (options.UseUpperDate = 1) Or Not (options.ExposureAdjustment = 0.0#) Then
                             kStrat = ProgressReporter.DateToNumber(strP, options.DateFormat)
                         End If
                         If (options.UseLowerDate = 1) Then
