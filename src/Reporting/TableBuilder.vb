@@ -399,6 +399,7 @@ Partial Module TableBuilder
         Else
             valueCounts(1) = 1
             values(1, 1) = first
+            count = 1
         End If
         If count > 0 Then
             found2 = FindValue(second, count, 1, factors(2).Var.DataType, values)
@@ -520,7 +521,7 @@ Partial Module TableBuilder
                         End If
                     End If
                 Next other
-                formulas(term) = Left(formulas(term), Len(formulas(term)) - 1)
+                If Len(formulas(term)) > 0 Then formulas(term) = Left(formulas(term), Len(formulas(term)) - 1)
             End If
         Next term
         ReDim flags(rowCount)
