@@ -188,8 +188,8 @@ Namespace Reporting
                 ' From here on this holds the highest row index with no missing values, not a
                 ' count.
                 _filteredRowCount = _lastValidRow
-                ' Keeps entries only up to position _lastValidRow.
-                ReDim Preserve _model.RowsAfterFilter(_filteredRowCount)    '1Jun03
+                ' Keeps entries up to the number of rows that passed the filter.
+                ReDim Preserve _model.RowsAfterFilter(_model.NumRowsAfterFilter)    '1Jun03
             Else
                 ' No usable row, so nothing is computed. The caller should check _filterState
                 ' before using the sums.
