@@ -92,7 +92,7 @@ Partial Friend NotInheritable Class TwoStageRegression
 					' If any regressor in the row is missing, no prediction is made and the row is
 					' neither printed nor counted toward the page.
 					skip13 = False
-					For nCount = 2 To _model.NumXexVars + _model.NumVenVars
+					For nCount = 2 To _model.NumXexVars + _model.NumVenVars + 1 + _model.Intercept
 
 						   If _rowData(_model.Vars(nCount).Var.VarNo) = -1.7E+308 Then
 							   skip13 = True
