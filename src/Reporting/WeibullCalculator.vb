@@ -133,6 +133,8 @@ Module WeibullCalculator
                     Exit For
                 End If
             Next bv
+        Else
+            o = MleEquation(cf, [as], bu, ce)
         End If
         d.Groups(y).wMLE.P.Value = ce
         d.Groups(y).wMLE.Q.Value = cf
@@ -218,7 +220,7 @@ Module WeibullCalculator
             With e(n)
                 d.Groups(m).Nxy = d.Groups(m).Nxy + 1
                 .Y = .Time
-                If n + 1 < x Then
+                If n < x Then
                     If .Time = e(n + 1).Time And e(n + 1).Censor = 0 Then
                         g = g + e(n + 1).Count
                         i = 1
@@ -233,6 +235,10 @@ Module WeibullCalculator
                 ' X is the beta quantile on the unit interval, not rescaled to the time range.
                 .X = NormalDistribution.BetaQuantile(r, [as], bu)
                 g = g + .Count
+                If i = 1 Then
+                    g = g - e(n + 1).Count
+                    i = 0
+                End If
             End With
         Next n
     End Sub
