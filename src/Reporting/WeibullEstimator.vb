@@ -238,7 +238,7 @@ Module WeibullEstimator
                     ' A censored row tied in time with this failure is counted as passed before
                     ' the increment. skipNext stops it from being counted again when the loop
                     ' reaches it.
-                    If N + 1 < rowCount Then
+                    If N + 1 <= rowCount Then
                         If ((.Time = rows(N + 1).Time) And (rows(N + 1).Censor = 0)) Then
                             adjustedCount = adjustedCount + rows(N + 1).Count
                             skipNext = 1
@@ -485,10 +485,10 @@ Module WeibullEstimator
         Else
             changeMean = 1
             changeStd = 1
-            ' The loop continues only while both relative changes exceed the tolerance, so it
-            ' stops as soon as either the mean or the standard deviation settles, or MaxIter is
+            ' The loop continues while either relative change exceeds the tolerance, so it
+            ' stops once both the mean and the standard deviation settle, or MaxIter is
             ' reached.
-            Do While changeMean > Nd And changeStd > Nd And iter < MaxIter
+            Do While (changeMean > Nd Or changeStd > Nd) And iter < MaxIter
                 iter = iter + 1
                 'reset the total elements in each iteration
                 AA = sumFailed
@@ -524,9 +524,12 @@ Module WeibullEstimator
                 End If
 
                 ' A zero mean or deviation would divide by zero in the relative-change test. The
-                ' routine returns here without writing anything to data.Groups.
+                ' routine marks the fit as failed in data.Groups and returns here.
                 If ((stdDev = 0) Or (mean = 0)) Then
                     logLikelihood = -1.7E+308
+                    data.Groups(groupIndex).LogLikelihood = -1.7E+308
+                    data.Groups(groupIndex).wMLE.Shape.Value = -1.7E+308
+                    data.Groups(groupIndex).wMLE.Scale.Value = -1.7E+308
                     Return
                 End If
 
