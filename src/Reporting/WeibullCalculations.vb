@@ -763,7 +763,7 @@ Module WeibullCalculations
                End If
 
                ' Censored row with the same time follows
-               If irow + 1 < NR AndAlso (.Time = Weibullrows(irow + 1).Time And Weibullrows(irow + 1).Censor = 0) Then
+               If irow + 1 <= NR AndAlso (.Time = Weibullrows(irow + 1).Time And Weibullrows(irow + 1).Censor = 0) Then
                   SumRemoved = SumRemoved + Weibullrows(irow + 1).Count
                   SkipNext = 1
                End If
@@ -1173,7 +1173,7 @@ Module WeibullCalculations
 
             WParm.median = Locate + 10 ^ SHAPE
             WParm.Mode = Locate + 10 ^ (SHAPE - 2.30258509299405 * SCALE * SCALE)
-            WParm.Variance = WParm.Mean * WParm.Mean * (10 ^ (2.30258509299405 * SCALE * SCALE) - 1)
+            WParm.Variance = (WParm.Mean - Locate) * (WParm.Mean - Locate) * (10 ^ (2.30258509299405 * SCALE * SCALE) - 1)
 
          Case 2
             WParm.Mean = Locate + Exp(SHAPE + SCALE * SCALE / 2)

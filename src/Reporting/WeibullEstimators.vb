@@ -35,7 +35,7 @@ Module WeibullEstimators
                 DParms.median = DThresh + 10 ^ (DShape)
                 DParms.Mode = DThresh + 10 ^ (DShape - 2.30258509299405 * DScale * DScale)
                 ' The variance reuses the Mean set above, so that line must stay first.
-                DParms.Variance = DParms.Mean * DParms.Mean * (10 ^ (2.30258509299405 * DScale * DScale) - 1.0#)
+                DParms.Variance = (DParms.Mean - DThresh) * (DParms.Mean - DThresh) * (10 ^ (2.30258509299405 * DScale * DScale) - 1.0#)
 
             Case Else 'Normal
                 ' In the normal case Shape is the mean and Scale the standard deviation.
@@ -228,7 +228,7 @@ Module WeibullEstimators
                     Data(I).Y = Log(T)
 
                     'A censored row at the same time is counted with this failure.
-                    If (I + 1 < N) AndAlso (Data(I).Time = Data(I + 1).Time And Data(I + 1).Censor = 0) Then
+                    If (I + 1 <= N) AndAlso (Data(I).Time = Data(I + 1).Time And Data(I + 1).Censor = 0) Then
                         ' The tied censored count enters R6 before the increment is taken. Tied
                         ' then makes the final Else below skip that row, so it is not added twice.
                         R6 = R6 + Data(I + 1).Count
