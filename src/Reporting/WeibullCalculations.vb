@@ -1035,9 +1035,9 @@ Module WeibullCalculations
 
          ' Initial population
          For IPop = 1 To NPop
-            ' For a draw r in [0, 1) this spans LowStart up to the midpoint of the range. With
-            ' LowStart 0, Upper 99.999 and r = 0.5, the member is about 25.
-            Pop(IPop) = (Upper + LowStart) / 2 + (RandomSource.NextRandom() - 1) * HalfRange
+            ' For a draw r in [0, 1) this spans LowStart up to Upper. With LowStart 0, Upper
+            ' 99.999 and r = 0.25, the member is about 25.
+            Pop(IPop) = (Upper + LowStart) / 2 + (2 * RandomSource.NextRandom() - 1) * HalfRange
             ' Members outside (LowLimit, TLimit) are redrawn as a random fraction of TLimit.
             If Pop(IPop) >= TLimit Then
                Pop(IPop) = TLimit * RandomSource.NextRandom()

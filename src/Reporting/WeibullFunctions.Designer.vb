@@ -55,8 +55,8 @@ Module WeibullFunctions
                 Case 7
                     Dim z As Double
                     z = (time - parms(1)) / parms(2)
-                    If (z < 300) = True Then
-                        hazard = 1 / parms(2) / (1 + Math.Exp(z))
+                    If (z > -300) = True Then
+                        hazard = 1 / parms(2) / (1 + Math.Exp(-z))
                     End If
             End Select
             result = hazard
@@ -540,7 +540,7 @@ Module WeibullFunctions
                                                         Else
                                                             expTerm = Math.Exp(300)
                                                         End If
-                                                        term = z - logScale - expTerm - timeValue
+                                                        term = z - logScale - expTerm
                                                     End If
                                                 End If
                                         End Select
@@ -871,7 +871,7 @@ Module WeibullFunctions
             For index = 1 To popSize
                 For parm = 1 To parmCount
                     If parm <= freeCount Then
-                        population(index, parm) = .wMLE.B(1, parm) + (RandomSource.NextRandom() - 1) * spread
+                        population(index, parm) = .wMLE.B(1, parm) + (2 * RandomSource.NextRandom() - 1) * spread
                         If parm = 2 Then
                             population(index, parm) = Math.Abs(population(index, parm))
                             'force shape to be positive
