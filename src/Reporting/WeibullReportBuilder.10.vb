@@ -114,7 +114,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
         Else
             Call ReportPrinter.WriteCells(_labels(18), 0, GT(j).NumLeftCensorRows, _columnIndex2, GT(j).SumLeftCensorCount, _columnIndex2, _heSection)
         End If
-        If GT(j).SumCensorCount > 0 Then
+        If GT(j).SumIntCensorCount > 0 Then
             Call ReportPrinter.Invoke(_labels(19), 0, GT(j).NumIntCensorRows, _columnIndex2, GT(j).SumIntCensorCount, _columnIndex2, GT(j).TMinICensor, _columnIndex2, GT(j).TMaxICensor, _columnIndex2, _heSection)
         Else
             Call ReportPrinter.WriteCells(_labels(19), 0, GT(j).NumIntCensorRows, _columnIndex2, GT(j).SumIntCensorCount, _columnIndex2, _heSection)
