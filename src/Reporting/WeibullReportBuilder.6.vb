@@ -88,6 +88,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
 
                 _lowerCi = _dataSet.InputValues(_rowIndex2) - .wPP.Threshold.Value
                 _logLikelihood = -1.7E+308
+                _alphaValue = 0.0
                 ' Ages at or below the threshold skip the prediction, so their time cells print
                 ' empty.
                 If _lowerCi > 0.0 Then
@@ -183,7 +184,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
 
                             ' Subtracting the unit's current age turns the absolute failure time
                             ' into the remaining time.
-                            _stdDevValue = _stdDevValue - _dataSet.InputValues(_rowIndex2)
+                            _stdDevValue = _stdDevValue - _lowerCi
 
                             ' Negative remaining times are shown as zero.
                             If _stdDevValue < 0.0 Then _stdDevValue = 0.0
