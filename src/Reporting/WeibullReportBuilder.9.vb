@@ -69,10 +69,10 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                     ' When _noteCount is nonzero, each value is shown as 1 minus itself (survival
                     ' instead of failure proportion), and cells left at the marker stay empty.
                     If _noteCount = 0 Then
-                        _rowCells(2) = ValueFormatter.FormatValue(_logLikelihood, _numberFormat)
-                        _rowCells(3) = ValueFormatter.FormatValue(_failureProbability, _numberFormat)
-                        _rowCells(5) = ValueFormatter.FormatValue(_hazardRatio, _numberFormat)
-                        _rowCells(4) = ValueFormatter.FormatValue(_upperCi, _numberFormat)
+                        If _logLikelihood <> -1.7E+308 Then _rowCells(2) = ValueFormatter.FormatValue(_logLikelihood, _numberFormat)
+                        If _failureProbability <> -1.7E+308 Then _rowCells(3) = ValueFormatter.FormatValue(_failureProbability, _numberFormat)
+                        If _hazardRatio <> -1.7E+308 Then _rowCells(4) = ValueFormatter.FormatValue(_hazardRatio, _numberFormat)
+                        If _upperCi <> -1.7E+308 Then _rowCells(5) = ValueFormatter.FormatValue(_upperCi, _numberFormat)
                     Else
                         If _logLikelihood <> -1.7E+308 Then _rowCells(2) = ValueFormatter.FormatValue(1 - _logLikelihood, _numberFormat)
                         If _failureProbability <> -1.7E+308 Then _rowCells(3) = ValueFormatter.FormatValue(1 - _failureProbability, _numberFormat)
