@@ -603,6 +603,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
         _pageIndex = 2
         ' Subgroup statistics are computed only in this pass.
         Call CalculateXbarChart()
+        If Len(_errorMessage) > 0 Then GoTo ProcErr
         Call ComputeSubgroupStatistics()
         Call BuildReport()
 
