@@ -189,7 +189,7 @@ Namespace Reporting
 
                         ' At most one exception is counted per observation, however many rules
                         ' fired.
-                        If Bars(CurrentIndex).Rruns <> 0 Then
+                        If Bars(CurrentIndex).Xruns <> 0 Or Bars(CurrentIndex).Rruns <> 0 Then
                             Parameters.NumExceptions = Parameters.NumExceptions + 1
                         End If
 

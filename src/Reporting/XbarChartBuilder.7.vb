@@ -203,7 +203,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 						End If
 					Next
 
-					If ChartTypes(_barCount).Xruns Then
+					If ChartTypes(_barCount).Xruns <> 0 Or ChartTypes(_barCount).Rruns <> 0 Then
 						_chartParams.NumExceptions = _chartParams.NumExceptions + 1
 					End If
 				End If

@@ -98,9 +98,9 @@ Namespace Reporting
                                 Exit For
                             End If
                         Next _pageWidth
-                        ' Only Xruns is counted here. NumExceptions is reset once before the loop
-                        ' and adds up over all charts.
-                        If ChartStatistics(PointIndex).Xruns Then ChartParameters.NumExceptions += 1
+                        ' A point counts once, by either run field. NumExceptions is reset once
+                        ' before the loop and adds up over all charts.
+                        If ChartStatistics(PointIndex).Xruns <> 0 Or ChartStatistics(PointIndex).Rruns <> 0 Then ChartParameters.NumExceptions += 1
                     End If
 
                 Next PointIndex
