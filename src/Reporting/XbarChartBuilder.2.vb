@@ -519,8 +519,10 @@ Partial Friend NotInheritable Class XbarChartBuilder
                     Case 0, 1, 2, 3
                         ' do nothing
                     Case 4
+                        _chartParams.CalcRows.RowKeepMethod = 1
                         _sectionSuffix = StringTable.GetString(920577) & _annotationItems(221).ParagraphValues(0) & StringTable.GetString(920592) & _annotationItems(222).ParagraphValues(0)
                     Case 5
+                        _chartParams.CalcRows.RowKeepMethod = 1
                         _sectionSuffix = StringTable.GetString(920577) & _annotationItems(223).ParagraphValues(0) & StringTable.GetString(920609) & _annotationItems(224).ParagraphValues(0)
                 End Select
 

@@ -501,14 +501,15 @@ Namespace Reporting
                     End If
                     ChartParameters.RemoveRowsCalcOneVal = CStr(ChartRecords(224).value(0))
                 End If
-                ' In this branch RowKeepMethod is not assigned for methods 4 and 5, so it keeps
-                ' the value the first pass left in it.
+                ' In this branch methods 4 and 5 both set RowKeepMethod to 1.
                 If ChartParameters.InputType = 1 Then
                     Select Case ChartParameters.CalcRows.Method
                         Case 0, 1, 2, 3
                         Case 4
+                            ChartParameters.CalcRows.RowKeepMethod = 1
                             _dataLabel = StringTable.GetString(920577) & ChartRecords(221).value(0) & StringTable.GetString(920592) & ChartRecords(222).value(0)
                         Case 5
+                            ChartParameters.CalcRows.RowKeepMethod = 1
                             _dataLabel = StringTable.GetString(920577) & ChartRecords(223).value(0) & StringTable.GetString(920609) & ChartRecords(224).value(0)
                     End Select
                 Else
@@ -582,6 +583,9 @@ Namespace Reporting
             _mode = 3
             _bandIndex = 2
             BuildXbarChart()
+            If Len(ErrorMessage) > 0 Then
+                GoTo ERR2
+            End If
             FillSubgroupStats()
             BuildReport2()
 

@@ -530,8 +530,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
 				End If
 				_chartParams.RemoveRowsCalcOneVal = CStr(RulerInfos(224).ParagraphValues(0))
 			End If
-			' Unlike the first pass, methods 4 and 5 do not set RowKeepMethod here, so it keeps
-			' its first-pass value.
+			' As in the first pass, methods 4 and 5 both set RowKeepMethod to 1.
 			If _chartParams.InputType = 1 Then
 				Select Case _chartParams.CalcRows.Method
 					Case 0 ' Bottom N rows
@@ -543,8 +542,10 @@ Partial Friend NotInheritable Class XbarChartBuilder3
 					Case 3 ' every nth row
 						Exit Select
 					Case 4
+						_chartParams.CalcRows.RowKeepMethod = 1
 						ReportTitle = "(" & RulerInfos(221).ParagraphValues(0) & " = " & RulerInfos(222).ParagraphValues(0)
 					Case 5
+						_chartParams.CalcRows.RowKeepMethod = 1
 						ReportTitle = "(" & RulerInfos(223).ParagraphValues(0) & " != " & RulerInfos(224).ParagraphValues(0)
 				End Select
 			Else
