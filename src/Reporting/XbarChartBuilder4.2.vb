@@ -377,6 +377,7 @@ Partial Friend NotInheritable Class XbarChartBuilder4
         End If
 
         If QcParams.PointLabelVar > 0 Then
+            CellWriter.LoadColumnFormat(ImportModels.ChartColumnCodes.FormatDefinition, QcParams.PointLabelVar, VariableInfo)
             Values(Index).InternalType = FENBEFEN.Enums._InternalType.Text
             If Len(VariableInfo.Format) > 0 Then
                 Values(Index).Format = VariableInfo.Format
