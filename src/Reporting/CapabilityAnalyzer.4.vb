@@ -869,7 +869,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
         ' segment 1 (segment -1) trigger a note with 0 right away.
         If ItemCount = 2 Then
             If Attempt > 1 Then
-                curSeg = 1
+                curSeg = XBars(1).Segment
                 For k = 1 To _chartParams.obscount
                     If XBars(k).Segment <> curSeg Then
                         lastRow = k - 1

@@ -804,7 +804,7 @@ Namespace Reporting
 
             If Sequence = 2 Then
                 If Anchor > 1 Then
-                    curSeg = 1
+                    curSeg = XBars(1).Segment
                     For k = 1 To ChartParams.obscount
                         ' Every change of segment index, including a change to a negative index,
                         ' adds the index of the last row before the change.

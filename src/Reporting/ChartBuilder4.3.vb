@@ -287,7 +287,7 @@ Partial Friend NotInheritable Class ChartBuilder4
 		End If
 		If ItemIndex = 2 Then
 			If PointCountX > 1 Then
-				currentSegment = 1
+				currentSegment = XbarItems(1).Segment
 				For obsIndex = 1 To QcParams.obscount
 					' The signed segment is compared, so moving into a gap also adds a boundary
 					' note. segmentEnd is an observation index, not a row.

@@ -723,7 +723,7 @@ Namespace Reporting
             ' observation number of the segment that ends.
             If CombinationCount = 2 Then
                 If BraceCount > 1 Then
-                    segNum = 1
+                    segNum = Bars(1).Segment
                     For obsNum = 1 To Parameters.obscount
                         If Bars(obsNum).Segment <> segNum Then
                             lastObs = obsNum - 1

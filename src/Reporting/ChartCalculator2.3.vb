@@ -322,7 +322,7 @@ Partial Friend NotInheritable Class ChartCalculator2
                 End If
                 If (Priority = 2) Then 'write ranges
                     If (FirstVisible > 1) Then
-                        currseg = 1
+                        currseg = Subgroups(1).Segment
                         For obsrow = 1 To .obscount
                             ' Each change of segment value appends the number of the observation
                             ' that ended the previous run.

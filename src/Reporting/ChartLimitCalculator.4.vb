@@ -699,7 +699,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
 
         If _decimalPlaces = 2 Then
             If SubgroupCount > 1 Then
-                prevSegment = 1
+                prevSegment = Subgroups(1).Segment
                 For k = 1 To Parameters.obscount
                     ' Each change of segment along the kept subgroups adds the index of the last
                     ' subgroup before it to the note. Negative segments count as changes too.

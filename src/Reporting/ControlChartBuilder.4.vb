@@ -714,7 +714,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
 		' positive one also counts as a change.
 		If _iterationCount = 2 Then
 			If SubgroupCount > 1 Then
-				segnum = 1
+				segnum = XbarTypes(1).Segment
 				For obsIndex = 1 To Parameters.obscount
 					If XbarTypes(obsIndex).Segment <> segnum Then
 						NumObs = obsIndex - 1

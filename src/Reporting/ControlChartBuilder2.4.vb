@@ -730,7 +730,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
         ' 1, 1, 2 add 3.
         If Precision = 2 Then
             If Capacity > 1 Then
-                curSegment = 1
+                curSegment = XbarTypes(1).Segment
                 For k = 1 To _chartParams.obscount
                     If XbarTypes(k).Segment <> curSegment Then
                         lastRow = k - 1

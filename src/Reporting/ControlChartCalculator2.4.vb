@@ -683,7 +683,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
       If _bayCount = 2 Then
          If _segmentCount2 > 1 Then
             Dim CurSegment As Integer
-            CurSegment = 1
+            CurSegment = _xbarPoints(1).Segment
             For i = 1 To _chartParams.obscount
                If _xbarPoints(i).Segment <> CurSegment Then
                   Dim stop_ As Integer

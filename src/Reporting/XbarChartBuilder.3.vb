@@ -824,7 +824,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 
 		If _pageIndex = 2 Then
 			If SubgroupTotal > 1 Then
-				Segment = 1
+				Segment = ChartTypes(1).Segment
 				' The annotation records the last observation index before each change of segment.
 				For i = 1 To _chartParams.obscount
 					If ChartTypes(i).Segment <> Segment Then

@@ -634,7 +634,7 @@ If _bandIndex = 1 Then
 End If
 If _bandIndex = 2 Then
 	If RowCount > 1 Then
-		currentSegment = 1
+		currentSegment = ChartStatistics(1).Segment
 		For obsIndex = 1 To ChartParameters.obscount
 			' A title entry is added at each change of segment, naming the last observation index
 			' before the change.

@@ -855,7 +855,7 @@ Namespace Reporting
             ' segment is appended to LimitName.
             If CutoffIndex = 2 Then
                 If SecondStage > 1 Then
-                    segmentNumber = 1
+                    segmentNumber = BarTypes(1).Segment
                     For rowIndex = 1 To _chartParams.obscount
                         If BarTypes(rowIndex).Segment <> segmentNumber Then
                             lastRow = rowIndex - 1

@@ -310,7 +310,7 @@ Partial Friend NotInheritable Class XbarChartBuilder4
             If PanelLeft > 1 Then
                 Dim currentSegment As Integer
                 Dim lastRow As Integer
-                currentSegment = 1
+                currentSegment = XBars(1).Segment
                 For i = 1 To QcParams.obscount
                     ' The segment is compared with its sign, so leaving a stage's calculation
                     ' range also counts as a boundary. lastRow is a point index, not a sheet row.

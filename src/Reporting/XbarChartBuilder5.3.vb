@@ -286,7 +286,7 @@ Namespace Reporting
             End If
             If _keyIndex = 2 Then
                 If _flagOne > 1 Then
-                    Seg = 1
+                    Seg = _xbarData(1).Segment
                     For i = 1 To _chartParams.obscount
                         ' Marks each change of Segment value, including a change of sign. hold is
                         ' the position in _xbarData, not the sheet row.
