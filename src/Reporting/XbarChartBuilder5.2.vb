@@ -359,6 +359,7 @@ Partial NotInheritable Class XbarChartBuilder5
         End If
 
         If _chartParams.PointLabelVar > 0 Then
+            CellWriter.GetVariableInfo(ImportModels.ChartColumnCodes.FormatDefinition, _chartParams.PointLabelVar, _varInfo)
             _valueItems(_cycleCount).InternalType = FENBEFEN.Enums._InternalType.Text
             If Len(_varInfo.Format) > 0 Then
                 _valueItems(_cycleCount).Format = _varInfo.Format
