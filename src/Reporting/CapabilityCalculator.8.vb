@@ -146,9 +146,10 @@ Partial Friend NotInheritable Class CapabilityCalculator
                     Bandwidth = Bandwidth + QcParams.capcount(Layer) - [Step]
                     SectionCount = 1
                 End If
-                ' A term is closed when pooled expected exceeds 5 or at the last class. After the
-                ' folded-in tail term is closed (SectionCount 2), no further terms are counted.
-                If ((Errors > 5.0#) Or (Marker = 8)) And (SectionCount < 2) Then
+                ' A term is closed when pooled expected exceeds 5, at the last class, or when the
+                ' tail has just been folded in. After the folded-in tail term is closed
+                ' (SectionCount 2), no further terms are counted.
+                If ((Errors > 5.0#) Or (Marker = 8) Or (SectionCount = 1)) And (SectionCount < 2) Then
                     PointCount = PointCount + 1
                     ' Chi-square term (O - E)^2 / E, e.g. observed 12 and expected 8 gives 16 / 8
                     ' = 2.

@@ -118,10 +118,11 @@ Partial Friend NotInheritable Class XbarChartCalculator
                     Jerk = Jerk + _parameters.capcount(_rowIndex) - Offset
                     SectionCount = 1
                 End If
-                ' A pool closes once its expected count exceeds 5, or at the last interval.
+                ' A pool closes once its expected count exceeds 5, at the last interval, or when
+                ' the tail has just been folded into it.
                 ' SectionCount 2 stops any pool from closing after the folded tail. For example,
                 ' observed 8 against expected 6 gives (8-6)^2/6 = 0.667.
-                If (Drift > 5 Or Threshold = 8) And SectionCount < 2 Then
+                If (Drift > 5 Or Threshold = 8 Or SectionCount = 1) And SectionCount < 2 Then
                     NodeCount = NodeCount + 1
                     Shear = (Jerk - Drift) * (Jerk - Drift) / Drift
                     Drift = 0.0#
