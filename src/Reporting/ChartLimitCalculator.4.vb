@@ -222,7 +222,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                     If _columnCount > Parameters.MaxCount Then
                         Parameters.MaxCount = _columnCount
                     End If
-                    If _columnCount > _plotIndices(Row) Then
+                    If Row > 0 AndAlso _columnCount > _plotIndices(Row) Then
                         _plotIndices(Row) = _columnCount
                     End If
                     If Row > 0 Then
@@ -258,12 +258,12 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                         ' Only subgroups with spread reach the block below, but every subgroup adds
                         ' its degrees of freedom to _plotWeights, so the pooled SD at 480 counts
                         ' constant subgroups too.
-                        _plotWeights(Row) += _columnCount - 1
+                        If Row > 0 Then _plotWeights(Row) += _columnCount - 1
                         If Subgroups(SubgroupIndex).SD > 0.0 Then
                             ' Sample SD with an n - 1 divisor. Example: 2, 4, 6 give mean 4,
                             ' squared deviations summing to 8, SD = sqrt(8 / 2) = 2.
                             Subgroups(SubgroupIndex).SD = Math.Sqrt(Subgroups(SubgroupIndex).SD / (_columnCount - 1))
-                            _plotZs(Row) += Subgroups(SubgroupIndex).SD * Subgroups(SubgroupIndex).SD * (_columnCount - 1)
+                            If Row > 0 Then _plotZs(Row) += Subgroups(SubgroupIndex).SD * Subgroups(SubgroupIndex).SD * (_columnCount - 1)
                             Call MathHelper.ClampValue(Subgroups(SubgroupIndex).SD, _skewAngle, _rotationAngle)
                             If Row > 0 Then
                                 _tickValues(Row) += Subgroups(SubgroupIndex).SD
@@ -412,7 +412,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                             If _columnCount > Parameters.MaxCount Then
                                 Parameters.MaxCount = _columnCount
                             End If
-                            If _columnCount > _plotIndices(Row) Then
+                            If Row > 0 AndAlso _columnCount > _plotIndices(Row) Then
                                 _plotIndices(Row) = _columnCount
                             End If
                             If Row > 0 Then
@@ -443,10 +443,10 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                                         _groupIndex = 1
                                     End If
                                 Next
-                                _plotWeights(Row) += _columnCount - 1
+                                If Row > 0 Then _plotWeights(Row) += _columnCount - 1
                                 If Subgroups(SubgroupIndex).SD > 0.0 Then
                                     Subgroups(SubgroupIndex).SD = Math.Sqrt(Subgroups(SubgroupIndex).SD / (_columnCount - 1))
-                                    _plotZs(Row) += Subgroups(SubgroupIndex).SD * Subgroups(SubgroupIndex).SD * (_columnCount - 1)
+                                    If Row > 0 Then _plotZs(Row) += Subgroups(SubgroupIndex).SD * Subgroups(SubgroupIndex).SD * (_columnCount - 1)
                                     Call MathHelper.ClampValue(Subgroups(SubgroupIndex).SD, _skewAngle, _rotationAngle)
                                     If Row > 0 Then
                                         _tickValues(Row) += Subgroups(SubgroupIndex).SD

@@ -291,7 +291,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
                     If ColumnCount > _parameters.MaxCount Then
                         _parameters.MaxCount = ColumnCount
                     End If
-                    If ColumnCount > Orders(_rowIndex) Then
+                    If _rowIndex > 0 AndAlso ColumnCount > Orders(_rowIndex) Then
                         Orders(_rowIndex) = ColumnCount
                     End If
 
@@ -339,9 +339,9 @@ Partial Friend NotInheritable Class XbarChartCalculator
                             ' SD squared times (n-1) gives back the subgroup's sum of squares.
                             ' Residuals / Gradients is then the pooled variance used for
                             ' CenterMatrix column 1.
-                            Residuals(_rowIndex) += XbarPoints(_segmentIndex).SD * XbarPoints(_segmentIndex).SD * (ColumnCount - 1)
+                            If _rowIndex > 0 Then Residuals(_rowIndex) += XbarPoints(_segmentIndex).SD * XbarPoints(_segmentIndex).SD * (ColumnCount - 1)
 
-                            Gradients(_rowIndex) += ColumnCount - 1 'sum of degrees of freedom
+                            If _rowIndex > 0 Then Gradients(_rowIndex) += ColumnCount - 1 'sum of degrees of freedom
 
                             MathHelper.ClampValue(XbarPoints(_segmentIndex).SD, Norm, Residual)
                             If _rowIndex > 0 Then
@@ -494,7 +494,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
                             If ColumnCount > _parameters.MaxCount Then
                                 _parameters.MaxCount = ColumnCount
                             End If
-                            If ColumnCount > Orders(_rowIndex) Then
+                            If _rowIndex > 0 AndAlso ColumnCount > Orders(_rowIndex) Then
                                 Orders(_rowIndex) = ColumnCount
                             End If
 
@@ -531,8 +531,8 @@ Partial Friend NotInheritable Class XbarChartCalculator
                                 Next
                                 If XbarPoints(_segmentIndex).SD > 0 Then
                                     XbarPoints(_segmentIndex).SD = Sqrt(XbarPoints(_segmentIndex).SD / (ColumnCount - 1))
-                                    Residuals(_rowIndex) = Residuals(_rowIndex) + XbarPoints(_segmentIndex).SD * XbarPoints(_segmentIndex).SD * (ColumnCount - 1)
-                                    Gradients(_rowIndex) = Gradients(_rowIndex) + (ColumnCount - 1)
+                                    If _rowIndex > 0 Then Residuals(_rowIndex) = Residuals(_rowIndex) + XbarPoints(_segmentIndex).SD * XbarPoints(_segmentIndex).SD * (ColumnCount - 1)
+                                    If _rowIndex > 0 Then Gradients(_rowIndex) = Gradients(_rowIndex) + (ColumnCount - 1)
                                     MathHelper.ClampValue(XbarPoints(_segmentIndex).SD, Norm, Residual)
                                     If _rowIndex > 0 Then
                                         Vector(_rowIndex) = Vector(_rowIndex) + XbarPoints(_segmentIndex).SD
