@@ -182,7 +182,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
                     End If
                 Next
                 ProgressReporter.DoEvents2()
-                If SegmentCounts(_rowIndex) > 0 Then
+                If SegmentCounts(_rowIndex) > 1 Then
                     SegmentSums(_rowIndex) = SegmentSums(_rowIndex) / SegmentCounts(_rowIndex)
                     ' Sample variance is the sum of squares minus n times the mean squared, over
                     ' n-1. For example, 2, 4, 6 give (56-48)/2 = 4, so the SD is 2.
@@ -197,7 +197,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
                     Forces(_rowIndex, 1) = ChartCenter
                     SdMatrix(_rowIndex, 1) = Pitch
                 Else
-                    ' With no values in limits, zeros are stored, but ChartMean and ChartCenter
+                    ' With fewer than two values in limits, zeros are stored, but ChartMean and ChartCenter
                     ' keep their prior values for the next pass.
                     Projection(_rowIndex, 1) = 0
                     Forces(_rowIndex, 1) = 0
