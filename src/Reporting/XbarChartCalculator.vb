@@ -590,8 +590,7 @@ Namespace Reporting
             Priority = 1
             Call BuildXbarChart()
 
-            ' Only the first chart build is checked for an error message. The second build at 694
-            ' is not checked.
+            ' Each chart build is checked for an error message before its report page is written.
             If Len(_errorMessage) > 0 Then
                 GoTo ShowError
             End If
@@ -767,6 +766,11 @@ Namespace Reporting
             Generation = 3
             Priority = 2
             Call BuildXbarChart()
+
+            If Len(_errorMessage) > 0 Then
+                GoTo ShowError
+            End If
+
             Call FillBarValues()
             Call BuildReport2()
             Call _panel.WriteProcSettingsReport(1, HeadKind)
