@@ -181,6 +181,7 @@ Namespace Reporting
 						O(i).Weight = -1.7E+308
 						O(i).Bias = -1.7E+308
 					End If
+					If varr <> -1.7E+308 Then
 					'Calculations for 2nd derivatives
 					ExpNu1Sq = (ExpNu + 1) * (ExpNu + 1)
 					Sum_CLSPY_CMPPY = Sum_CLSPY_CMPPY + O(i).Epsilon * Log(1 + ExpNu)
@@ -293,6 +294,7 @@ Namespace Reporting
 						DenAA2 = th * th * th * OnePlusThMu * OnePlusThMu
 						FacAA = NumAA / DenAA2
 						SubR.Hess(0, 0) = SubR.Hess(0, 0) + O(i).Epsilon * (FacAA + Sum1)
+					End If
 					End If
 				Next
 
