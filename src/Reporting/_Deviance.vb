@@ -6,10 +6,10 @@ Partial Friend NotInheritable Class AnalysisReport
         Dim i1, j1 As Integer
         Select Case Parameters2.ModelType
             Case 1
-                ' Fold is assigned only inside the row loop, so here it still holds the value left
-                ' by the previous call.
-                If Fold > ReportSettings.MaxRows Then Exit Sub
-                ' Width is 7 plus the row count, for example 120 rows give 127. Types 3 and 6 use
+                ' The row limit is checked against this report's row count before anything is
+                ' written.
+                If Parameters2.Summary.Total > ReportSettings.MaxRows Then Exit Sub
+                ' Width is 7 plus the row count, for example 120 rows give 127. Types 3, 6 and 16 use
                 ' the YMissing count instead, because they print only those rows.
                 ReportSettings.PageLayout.OutputWidth = 7 + Parameters2.Summary.Total
                 i1 = 8
@@ -61,7 +61,11 @@ Partial Friend NotInheritable Class AnalysisReport
                 i1 = 18
                 ReportPrinter.AddSectionEntry(j1, i1, Segment, Sections)
             Case 14 To 16
-                ReportSettings.PageLayout.OutputWidth = 7 + Parameters2.Summary.Total
+                If Parameters2.ModelType = 16 Then
+                    ReportSettings.PageLayout.OutputWidth = 7 + Parameters2.Summary.YMissing
+                Else
+                    ReportSettings.PageLayout.OutputWidth = 7 + Parameters2.Summary.Total
+                End If
                 j1 = 15
                 i1 = 15
                 ReportPrinter.AddSectionEntry(j1, i1, Segment, Sections)
