@@ -86,7 +86,11 @@ Namespace Reporting
                 RowValues(2) = ValueFormatter.FormatValue(_poissonSummaries(ActiveIndex).LogLike, _formatStrings(6))
                 ' This is the same fraction of the Variance-to-Sigma gap as in the detail rows,
                 ' worked out for each number of terms.
-                _improvementRatio = (_poissonSummaries(ActiveIndex).LogLike - _model.Variance) / (_model.Sigma - _model.Variance)
+                If _model.Sigma > _model.Variance Then
+                    _improvementRatio = (_poissonSummaries(ActiveIndex).LogLike - _model.Variance) / (_model.Sigma - _model.Variance)
+                Else
+                    _improvementRatio = 0
+                End If
                 ' This is twice the drop from Sigma to this row's log-likelihood. Example: Sigma
                 ' -100 and LogLike -105 give 10.
                 _pivotValue = 2 * (_model.Sigma - _poissonSummaries(ActiveIndex).LogLike)
