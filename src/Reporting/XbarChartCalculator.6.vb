@@ -181,7 +181,7 @@ Namespace Reporting
                             _parameters.cpk(_rowIndex) = _parameters.cpk2(_rowIndex)
                         End If
                         'capability
-                        If _parameters.capcount(_rowIndex) > 1 Then
+                        If _parameters.capcount(_rowIndex) > 1 And _parameters.capcount(_rowIndex) <> 3 Then
                             Inertia = _parameters.capcount(_rowIndex) - 1
                             Ratio = _parameters.cpk(_rowIndex) * _parameters.cpk(_rowIndex) / (2 * (Inertia - 2)) * (1 + 6 / Inertia)
                             Ratio = Ratio + Inertia / (9 * (Inertia - 2)) / _parameters.capcount(_rowIndex)
