@@ -755,11 +755,11 @@ Partial Friend NotInheritable Class XbarChartBuilder
 				ElseIf _chartParams.StageType = 0 Then
 					_plotGridY(ColumnIndex, 0) = _chartParams.FixedSigma
 				Else
-					' Segments beyond _secondIndex reuse the value stored at _firstIndex.
+					' Segments beyond _secondIndex reuse the value stored at _secondIndex.
 					If ColumnIndex <= _secondIndex Then
 						_plotGridY(ColumnIndex, 0) = _sectionWidths(ColumnIndex)
 					Else
-						_plotGridY(ColumnIndex, 0) = _sectionWidths(_firstIndex)
+						_plotGridY(ColumnIndex, 0) = _sectionWidths(_secondIndex)
 					End If
 				End If
 			End If

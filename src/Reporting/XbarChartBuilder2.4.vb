@@ -575,7 +575,7 @@ For ChartIndex = 1 To RowCount
 				If ChartIndex <= _sampleTotal Then
 					_plotMatrix(ChartIndex, 0) = _bandWeights(ChartIndex)
 				Else
-					_plotMatrix(ChartIndex, 0) = _bandWeights(_sampleIndex)
+					_plotMatrix(ChartIndex, 0) = _bandWeights(_sampleTotal)
 				End If
 			End If
 		End If
