@@ -229,7 +229,7 @@ If ChartParameters.InputType = 0 Then
 				If _columnCount < ChartParameters.mincount(ChartIndex) Then ChartParameters.mincount(ChartIndex) = _columnCount
 			End If
 			If _columnCount > ChartParameters.MaxCount Then ChartParameters.MaxCount = _columnCount
-			If _columnCount > _plotIndices(ChartIndex) Then _plotIndices(ChartIndex) = _columnCount
+			If ChartIndex > 0 AndAlso _columnCount > _plotIndices(ChartIndex) Then _plotIndices(ChartIndex) = _columnCount
 			If ChartIndex > 0 Then _countList(ChartIndex) += 1
 			If _columnCount > 1 Then
 				If ChartIndex > 0 Then _indexList(ChartIndex) += 1
@@ -255,7 +255,7 @@ If ChartParameters.InputType = 0 Then
 						_groupIndex = 1
 					End If
 				Next _pageWidth
-				_plotWeights(ChartIndex) += _columnCount - 1
+				If ChartIndex > 0 Then _plotWeights(ChartIndex) += _columnCount - 1
 				If ChartStatistics(PointIndex).SD > 0.0 Then
 					' Sample standard deviation with n - 1. For example, values 2, 4 and 6 have
 					' mean 4 and squared deviations summing to 8, so the SD is sqrt(8 / 2) = 2.
@@ -263,7 +263,7 @@ If ChartParameters.InputType = 0 Then
 					' These two sums add SD² × (n - 1) and n - 1 per subgroup, giving a pooled SD
 					' later. For example, SD 2 with n = 3 and SD 1 with n = 2 give sqrt((8 + 1) /
 					' 3), about 1.73. A subgroup whose values are all equal adds only its n - 1.
-					_plotZValues(ChartIndex) += ChartStatistics(PointIndex).SD * ChartStatistics(PointIndex).SD * (_columnCount - 1)
+					If ChartIndex > 0 Then _plotZValues(ChartIndex) += ChartStatistics(PointIndex).SD * ChartStatistics(PointIndex).SD * (_columnCount - 1)
 					MathHelper.ClampValue(ChartStatistics(PointIndex).SD, _sectionOffset, _sectionHeight)
 					If ChartIndex > 0 Then
 						_rulerMarks(ChartIndex) += ChartStatistics(PointIndex).SD
@@ -387,7 +387,7 @@ Else
 						If _columnCount < ChartParameters.mincount(ChartIndex) Then ChartParameters.mincount(ChartIndex) = _columnCount
 					End If
 					If _columnCount > ChartParameters.MaxCount Then ChartParameters.MaxCount = _columnCount
-					If _columnCount > _plotIndices(ChartIndex) Then _plotIndices(ChartIndex) = _columnCount
+					If ChartIndex > 0 AndAlso _columnCount > _plotIndices(ChartIndex) Then _plotIndices(ChartIndex) = _columnCount
 					If ChartIndex > 0 Then _countList(ChartIndex) += 1
 					If _columnCount > 1 Then
 						If ChartIndex > 0 Then _indexList(ChartIndex) += 1
@@ -411,10 +411,10 @@ Else
 								_groupIndex = 1
 							End If
 						Next _pageWidth
-						_plotWeights(ChartIndex) += _columnCount - 1
+						If ChartIndex > 0 Then _plotWeights(ChartIndex) += _columnCount - 1
 						If ChartStatistics(PointIndex).SD > 0.0 Then
 							ChartStatistics(PointIndex).SD = Math.Sqrt(ChartStatistics(PointIndex).SD / (_columnCount - 1))
-							_plotZValues(ChartIndex) += ChartStatistics(PointIndex).SD * ChartStatistics(PointIndex).SD * (_columnCount - 1)
+							If ChartIndex > 0 Then _plotZValues(ChartIndex) += ChartStatistics(PointIndex).SD * ChartStatistics(PointIndex).SD * (_columnCount - 1)
 							MathHelper.ClampValue(ChartStatistics(PointIndex).SD, _sectionOffset, _sectionHeight)
 							If ChartIndex > 0 Then
 								_rulerMarks(ChartIndex) += ChartStatistics(PointIndex).SD
