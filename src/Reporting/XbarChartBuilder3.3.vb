@@ -304,7 +304,7 @@ Namespace Reporting
                         If ColumnCount > _chartParams.MaxCount Then _chartParams.MaxCount = ColumnCount
 
                         ' Find the max
-                        If ColumnCount > ScatterIndexes(FirstSection) Then ScatterIndexes(FirstSection) = ColumnCount
+                        If FirstSection > 0 AndAlso ColumnCount > ScatterIndexes(FirstSection) Then ScatterIndexes(FirstSection) = ColumnCount
                         If FirstSection > 0 Then ItemCodes(FirstSection) += 1
                         ' Only subgroups with more than one value get an SD. Single values feed
                         ' FirstSeries, ThirdSeries and SecondSeries, which estimate sigma from
@@ -343,7 +343,7 @@ Namespace Reporting
                             ' A subgroup whose values are all equal keeps SD 0. It then adds only
                             ' its n - 1 to FourthScatter and nothing to ThirdScatter or PeakValues,
                             ' although it was already counted in ItemOrder.
-                            FourthScatter(FirstSection) += (ColumnCount - 1)
+                            If FirstSection > 0 Then FourthScatter(FirstSection) += (ColumnCount - 1)
                             If BarTypes(_subgroupIndex).SD > 0 Then
                                 ' This is the sample SD with n - 1. Values 2, 4, 6 have mean 4 and
                                 ' sum of squares 8, so SD = sqrt(8 / 2) = 2.
@@ -352,7 +352,7 @@ Namespace Reporting
                                 ' subgroup's sum of squares. ThirdScatter / FourthScatter is then
                                 ' the pooled variance. Subgroups (2,4,6) and (1,3) give (8 + 2) /
                                 ' (2 + 1) = 3.33.
-                                ThirdScatter(FirstSection) += BarTypes(_subgroupIndex).SD * BarTypes(_subgroupIndex).SD * (ColumnCount - 1)
+                                If FirstSection > 0 Then ThirdScatter(FirstSection) += BarTypes(_subgroupIndex).SD * BarTypes(_subgroupIndex).SD * (ColumnCount - 1)
 
                                 MathHelper.ClampValue(BarTypes(_subgroupIndex).SD, FifthPeak, FourthPeak)
                                 If FirstSection > 0 Then PeakValues(FirstSection) += BarTypes(_subgroupIndex).SD
@@ -524,7 +524,7 @@ Namespace Reporting
                                 If ColumnCount > _chartParams.MaxCount Then _chartParams.MaxCount = ColumnCount
 
                                 ' Find the max
-                                If ColumnCount > ScatterIndexes(FirstSection) Then ScatterIndexes(FirstSection) = ColumnCount
+                                If FirstSection > 0 AndAlso ColumnCount > ScatterIndexes(FirstSection) Then ScatterIndexes(FirstSection) = ColumnCount
                                 If FirstSection > 0 Then ItemCodes(FirstSection) += 1
                                 If ColumnCount > 1 Then
 
@@ -552,11 +552,11 @@ Namespace Reporting
                                         End If
                                     Next
 
-                                    FourthScatter(FirstSection) += (ColumnCount - 1)
+                                    If FirstSection > 0 Then FourthScatter(FirstSection) += (ColumnCount - 1)
                                     If BarTypes(_subgroupIndex).SD > 0 Then
 
                                         BarTypes(_subgroupIndex).SD = Math.Sqrt(BarTypes(_subgroupIndex).SD / (ColumnCount - 1))
-                                        ThirdScatter(FirstSection) += BarTypes(_subgroupIndex).SD * BarTypes(_subgroupIndex).SD * (ColumnCount - 1)
+                                        If FirstSection > 0 Then ThirdScatter(FirstSection) += BarTypes(_subgroupIndex).SD * BarTypes(_subgroupIndex).SD * (ColumnCount - 1)
 
                                         MathHelper.ClampValue(BarTypes(_subgroupIndex).SD, FifthPeak, FourthPeak)
                                         If FirstSection > 0 Then PeakValues(FirstSection) += BarTypes(_subgroupIndex).SD
@@ -786,7 +786,7 @@ Namespace Reporting
                     ElseIf FirstSection <= SecondRank Then
                         SecondMatrix(FirstSection, 0) = LowerSeries(FirstSection)
                     Else
-                        SecondMatrix(FirstSection, 0) = LowerSeries(FirstRank)
+                        SecondMatrix(FirstSection, 0) = LowerSeries(SecondRank)
                     End If
                 End If
                 ' Column 0 sigma is turned into an expected average range by multiplying by d2. It
