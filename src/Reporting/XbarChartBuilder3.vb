@@ -455,6 +455,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
 			End If
 		End If
 		If _chartParams.LabelVar > 0 Then
+			Call CellWriter.GetVariableInfo(ImportModels.ChartColumnCodes.FormatDefinition, _chartParams.LabelVar, VarInfo)
 			FirstValueTypes(FirstLimitCount).InternalType = FENBEFEN.Enums._InternalType.Text
 			If Len(VarInfo.Format) > 0 Then
 				FirstValueTypes(FirstLimitCount).Format = VarInfo.Format
@@ -462,6 +463,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
 			End If
 		End If
 		If _chartParams.PointLabelVar > 0 Then
+			Call CellWriter.GetVariableInfo(ImportModels.ChartColumnCodes.FormatDefinition, _chartParams.PointLabelVar, VarInfo)
 			FirstValueTypes(SecondLimitCount).InternalType = FENBEFEN.Enums._InternalType.Text
 			If Len(VarInfo.Format) > 0 Then
 				FirstValueTypes(SecondLimitCount).Format = VarInfo.Format
@@ -618,6 +620,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
 		CenterCount = 3
 		CutoffIndex = 2
 		Call BuildChartData()
+		If Len(_errorMessage) > 0 Then GoTo ShowError
 		' Statistics are filled and the procedure settings written only in the second pass, after
 		' both builds.
 		Call FillStatistics()
