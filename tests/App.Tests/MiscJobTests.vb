@@ -44,6 +44,22 @@ Public Class MiscJobTests
     End Sub
 
     ''' <summary>
+    ''' Runs test (334) of three categories, 1 3 3 2 2 2 2 (counts 1, 2 and 4): the largest count is
+    ''' at most the others' sum plus one, so every value can start a run (2 3 2 3 2 1 2), at most 7.
+    ''' </summary>
+    <Fact>
+    Public Sub RunsOfSeveralCategoriesMaximum()
+        Dim rows()() As String = {({"1"}), ({"3"}), ({"3"}), ({"2"}), ({"2"}), ({"2"}), ({"2"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_334_RunsAnalysis_1, 334,
+            Sub(p)
+                p.Textbox1(1).Text = "2"
+                p.Textbox1(2).Text = "1"
+                p.Checkbox1(9).CheckState = CheckState.Checked
+            End Sub)
+        Assert.Contains(StringTable.GetString(1286227) & vbTab & "7" & vbTab, report)
+    End Sub
+
+    ''' <summary>
     ''' Two-means group sequential design (400), two-sided at 0.05 with the O'Brien-Fleming
     ''' boundary c / sqrt(t) at two equally spaced looks: c 1.977431 solved with the bivariate
     ''' normal (correlation sqrt 0.5, scipy), so nominal levels 2 (1 - Phi(c / sqrt 0.5)) 0.005166
