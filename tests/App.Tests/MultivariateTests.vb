@@ -104,6 +104,25 @@ Public Class MultivariateTests
     End Sub
 
     ''' <summary>
+    ''' Correspondence analysis (45) of the 3 by 3 table above with an empty row added: the empty
+    ''' row has no mass and adds nothing, so the total inertia stays 10 / 49 = 0.204082.
+    ''' </summary>
+    <Fact>
+    Public Sub CorrespondenceAnalysisEmptyRow()
+        Dim rows()() As String = {({"20", "10", "5"}), ({"0", "0", "0"}), ({"10", "15", "10"}), ({"5", "10", "20"})}
+        Dim report = RunFromNavigator(rows, Function(n) n.P_045_CorrespondenceAnalysis, 45,
+            Sub(p)
+                p.Textbox1(1).Text = "1 2 3"
+                p.Textbox1(2).Text = ""
+                p.Textbox1(3).Text = ""
+                p.Textbox1(4).Text = ""
+                p.Combobox1(6).Text = "2"
+            End Sub)
+        ReportRun.AssertShows(report, 10 / 49, 0.000001)
+        Assert.DoesNotContain("NaN", report)
+    End Sub
+
+    ''' <summary>
     ''' Item analysis (49) of four items: Cronbach's alpha 0.929239, standardized 0.930263; without
     ''' item 1 alpha is 0.898515 and its correlation with the other items' total 0.863934.
     ''' </summary>
