@@ -23,4 +23,17 @@ Public Class LifeRegressionTests
         ReportRun.AssertShows(report, 0.17395, 0.0001)
     End Sub
 
+    ''' <summary>
+    ''' The same fit with an eleventh row coded I, the interval code, while no interval column is
+    ''' given: the row has no upper bound, so it is left out and the fit is that of the ten rows.
+    ''' </summary>
+    <Fact>
+    Public Sub WeibullRegressionLeavesOutIntervalRowWithoutUpperColumn()
+        Dim rows()() As String = {({"5", "1", "F"}), ({"8", "1", "F"}), ({"12", "1", "C"}), ({"3", "2", "F"}), ({"4", "2", "F"}), ({"7", "2", "F"}), ({"2", "3", "F"}), ({"3", "3", "C"}), ({"6", "1", "F"}), ({"1.5", "3", "F"}), ({"4", "2", "I"})}
+        Dim settings = ReportRun.Cells(1, "1", 4, "2", 3, "3", 156, "F", 157, "C", 159, "I", 160, 7, 8, 0.05, 12, 50, 13, 0.00001, 59, 1)
+        Dim report = ReportRun.Report(rows, Sub(panel) Call New ScatterPlotBuilder2().LoadReport(103, settings, panel))
+        ReportRun.AssertShows(report, 2.880268, 0.000002)
+        ReportRun.AssertShows(report, -0.626767, 0.000002)
+    End Sub
+
 End Class
