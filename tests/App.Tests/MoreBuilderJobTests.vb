@@ -126,6 +126,17 @@ Public Class MoreBuilderJobTests
         Assert.Equal(3, ReportSettings.EditorHost.textControl1.Images.Count())
     End Sub
 
+    ''' <summary>
+    ''' The matched-pair meta-analysis (179) with a study whose cells c and d are both 0 (a 7, b 3):
+    ''' its second proportion is (a + c) / n = 0.7, as for the other studies.
+    ''' </summary>
+    <Fact>
+    Public Sub MetaAnalysisOfPairedProportionsWithEmptySecondRow()
+        Dim rows()() As String = {({"12", "8", "3", "27"}), ({"20", "10", "5", "15"}), ({"7", "3", "0", "0"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_179_MetaCProp_2, 179, AddressOf TypeStudyColumns)
+        ReportRun.AssertShows(report, 0.7, 0.000001)
+    End Sub
+
     ''' <summary>The study columns C1 to C4 and the studies-and-total forest plot (cell 10); alpha 0.05, the three measures and the summary, study and limits tables as the panel has them.</summary>
     Private Shared Sub TypeStudyColumns(ByVal p As FENBEFEN.PanelFrm)
         For k As Integer = 1 To 4
