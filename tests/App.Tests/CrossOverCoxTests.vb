@@ -113,6 +113,23 @@ Public Class CrossOverCoxTests
     End Sub
 
     ''' <summary>
+    ''' Equivalence (417) within -1 and 1 by two one-sided t tests: 3.75 / 0.559017 = 6.708204 and
+    ''' 1.75 / 0.559017 = 3.130495 on 6 df give p 0.0002665 and 0.9898441; the test's probability
+    ''' is the larger, so 0.9898441 is shown twice.
+    ''' </summary>
+    <Fact>
+    Public Sub CrossOverEquivalenceTestTakesTheLargerProbability()
+        Dim report = RunCrossOver(Function(n) n.P_417_CrossOverEq, 417, {37},
+            Sub(p)
+                p.Combobox1(6).Text = "1"
+                p.Combobox1(28).Text = ""
+                p.ControlDefs(7).Values(0) = 0
+            End Sub)
+        ReportRun.AssertShows(report, 0.0002665, 0.0000001)
+        Assert.Equal(2, Text.RegularExpressions.Regex.Matches(report, "0\.9898441").Count)
+    End Sub
+
+    ''' <summary>
     ''' Equivalence (417) within -5 and 5: the 90% limits 2.75 -+ 1.943180 * 0.559017 = 1.663729
     ''' and 3.836271; Westlake's symmetric limit 3.554908 (k1 + k2 = 2 (11.25 - 14) / 0.559017);
     ''' Fieller's 90% limits of the ratio 14 / 11.25 (Saa 7 / 6, Sbb 10 / 6, Sab 1 / 6), 114.2116%
