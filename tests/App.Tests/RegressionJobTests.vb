@@ -35,6 +35,27 @@ Public Class RegressionJobTests
     End Sub
 
     ''' <summary>
+    ''' The same fit with the row listing on and two rows past the last complete one: row 11 lacks
+    ''' C1 and still lists its prediction 0.925481 + 0.933091 * 3 + 0.736958 * 2 = 5.198670; row 12
+    ''' lacks C2, the last regressor, and is left out of the listing.
+    ''' </summary>
+    <Fact>
+    Public Sub TwoStageListingPastTheLastCompleteRow()
+        Dim rows()() As String = {({"3", "1", "2", "1", "4"}), ({"5", "2", "1", "3", "2"}), ({"7", "3", "4", "2", "5"}), ({"6", "4", "3", "5", "1"}), ({"10", "5", "6", "4", "6"}), ({"12", "6", "5", "7", "3"}), ({"11", "7", "8", "6", "7"}), ({"15", "8", "7", "9", "2"}), ({"9", "2", "6", "3", "8"}), ({"4", "5", "2", "8", "1"}), ({"", "2", "3", "4", "5"}), ({"8", "", "3", "4", "5"})}
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_385_TSLS1b, 385,
+            Sub(p)
+                ClearHidden(p)
+                p.Textbox1(1).Text = "1"
+                p.Textbox1(2).Text = "3"
+                p.Textbox1(3).Text = "2"
+                p.Textbox1(4).Text = "4 5"
+                p.Checkbox1(222).CheckState = CheckState.Checked
+            End Sub)
+        ReportRun.AssertShows(report, 5.19867, 0.0005)
+        Assert.DoesNotMatch("\d{20}", report)
+    End Sub
+
+    ''' <summary>
     ''' Geometric regression (384) of C1 on a 0/1 group C2 (exposure and frequency columns of
     ''' ones): the fitted means are the group means 1.4 and 4, so the log likelihood is
     ''' sum(y ln mu - (y + 1) ln(1 + mu)) = -20.660380, the deviance against the saturated
