@@ -19,6 +19,17 @@ Public Class DescriptiveProcedureTests
     End Sub
 
     ''' <summary>
+    ''' 1 2 3 4 5 6 11: hinge depth 2.5, so the hinges are (2 + 3) / 2 = 2.5 and (5 + 6) / 2 = 5.5;
+    ''' the upper fence 5.5 + 1.5 * 3 = 10 leaves 11 on the High line.
+    ''' </summary>
+    <Fact>
+    Public Sub StemAndLeafPlotAveragesBothHalfDepthHinges()
+        Dim rows()() As String = {"1", "2", "3", "4", "5", "6", "11"}.Select(Function(v) New String() {v}).ToArray()
+        Dim report = MultivariateTests.RunFromNavigator(rows, Function(n) n.P_319_StemLeaf0, 319, Sub(p) p.Textbox1(1).Text = "1")
+        Assert.Contains("High" & StringTable.GetString(327389) & "11", report)
+    End Sub
+
+    ''' <summary>
     ''' Left 11 12 23 and right 15 27 28 31: merged, the same scale as above (n 7, step 5 after
     ''' 10 log10(7) = 8 lines); the 2 stem's lower half holds the left 3 and its upper half the right 78.
     ''' </summary>
