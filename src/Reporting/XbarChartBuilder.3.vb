@@ -755,11 +755,11 @@ Partial Friend NotInheritable Class XbarChartBuilder
 				ElseIf _chartParams.StageType = 0 Then
 					_plotGridY(ColumnIndex, 0) = _chartParams.FixedSigma
 				Else
-					' Segments beyond _secondIndex reuse the value stored at _firstIndex.
+					' Segments beyond _secondIndex reuse the value stored at _secondIndex.
 					If ColumnIndex <= _secondIndex Then
 						_plotGridY(ColumnIndex, 0) = _sectionWidths(ColumnIndex)
 					Else
-						_plotGridY(ColumnIndex, 0) = _sectionWidths(_firstIndex)
+						_plotGridY(ColumnIndex, 0) = _sectionWidths(_secondIndex)
 					End If
 				End If
 			End If
@@ -824,7 +824,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 
 		If _pageIndex = 2 Then
 			If SubgroupTotal > 1 Then
-				Segment = 1
+				Segment = ChartTypes(1).Segment
 				' The annotation records the last observation index before each change of segment.
 				For i = 1 To _chartParams.obscount
 					If ChartTypes(i).Segment <> Segment Then

@@ -455,6 +455,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
 			End If
 		End If
 		If _chartParams.LabelVar > 0 Then
+			Call CellWriter.GetVariableInfo(ImportModels.ChartColumnCodes.FormatDefinition, _chartParams.LabelVar, VarInfo)
 			FirstValueTypes(FirstLimitCount).InternalType = FENBEFEN.Enums._InternalType.Text
 			If Len(VarInfo.Format) > 0 Then
 				FirstValueTypes(FirstLimitCount).Format = VarInfo.Format
@@ -462,6 +463,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
 			End If
 		End If
 		If _chartParams.PointLabelVar > 0 Then
+			Call CellWriter.GetVariableInfo(ImportModels.ChartColumnCodes.FormatDefinition, _chartParams.PointLabelVar, VarInfo)
 			FirstValueTypes(SecondLimitCount).InternalType = FENBEFEN.Enums._InternalType.Text
 			If Len(VarInfo.Format) > 0 Then
 				FirstValueTypes(SecondLimitCount).Format = VarInfo.Format
@@ -530,8 +532,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
 				End If
 				_chartParams.RemoveRowsCalcOneVal = CStr(RulerInfos(224).ParagraphValues(0))
 			End If
-			' Unlike the first pass, methods 4 and 5 do not set RowKeepMethod here, so it keeps
-			' its first-pass value.
+			' As in the first pass, methods 4 and 5 both set RowKeepMethod to 1.
 			If _chartParams.InputType = 1 Then
 				Select Case _chartParams.CalcRows.Method
 					Case 0 ' Bottom N rows
@@ -543,8 +544,10 @@ Partial Friend NotInheritable Class XbarChartBuilder3
 					Case 3 ' every nth row
 						Exit Select
 					Case 4
+						_chartParams.CalcRows.RowKeepMethod = 1
 						ReportTitle = "(" & RulerInfos(221).ParagraphValues(0) & " = " & RulerInfos(222).ParagraphValues(0)
 					Case 5
+						_chartParams.CalcRows.RowKeepMethod = 1
 						ReportTitle = "(" & RulerInfos(223).ParagraphValues(0) & " != " & RulerInfos(224).ParagraphValues(0)
 				End Select
 			Else
@@ -617,6 +620,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
 		CenterCount = 3
 		CutoffIndex = 2
 		Call BuildChartData()
+		If Len(_errorMessage) > 0 Then GoTo ShowError
 		' Statistics are filled and the procedure settings written only in the second pass, after
 		' both builds.
 		Call FillStatistics()
