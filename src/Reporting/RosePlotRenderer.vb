@@ -635,14 +635,14 @@ Namespace Reporting
             'zero out the group statistics
             For statIndex = 0 To numGroups
                 With stats(statIndex)
-                    .c88928f915d7583e2649a99221c58e728 = 0
-                    .c0b4c7760eb05eca1e993266b94bfd2a7 = 0.0
-                    .ce60de715f52663d353aa66b10f9c454b = 0.0
-                    .c97e63d04db660cd7548646d9156af8f2 = 0.0
-                    .c1263361946712404c34b25c2f34b2a8e = 0.0
-                    .ca131b048553aca538036f347c256dc43 = 0.0
-                    .ce29c33727abdf9eeddf1bfabdb7af7ae = 0.0
-                    .cb6f75f4ee5da7ea84234feaf39754242 = 0.0
+                    .N = 0
+                    .TotalX = 0.0
+                    .TotalY = 0.0
+                    .TotalXY = 0.0
+                    .TotalXX = 0.0
+                    .TotalYY = 0.0
+                    .UnusedTotal1 = 0.0
+                    .UnusedTotal2 = 0.0
                 End With
             Next
 
@@ -658,7 +658,7 @@ Namespace Reporting
             sortY = False
             unusedFlag1 = False
 
-            counter.c142bc75dc975d24f21cbc2d3bf3732ff = 0
+            counter.Count = 0
             If sortX Then
                 ReDim sortedX(numPoints)
                 ReDim sortedXRows(numPoints)
@@ -688,37 +688,37 @@ Namespace Reporting
                 ' -1.7E+308 is the missing-value marker; rows carrying it on either axis are left
                 ' out of the sums.
                 If xValue <> -1.7E+308 And yValue <> -1.7E+308 Then
-                    counter.c142bc75dc975d24f21cbc2d3bf3732ff = counter.c142bc75dc975d24f21cbc2d3bf3732ff + 1
+                    counter.Count = counter.Count + 1
 
                     If sortX Then
-                        sortedX(counter.c142bc75dc975d24f21cbc2d3bf3732ff) = xValue
-                        sortedXRows(counter.c142bc75dc975d24f21cbc2d3bf3732ff) = rowIndex
+                        sortedX(counter.Count) = xValue
+                        sortedXRows(counter.Count) = rowIndex
                     End If
 
                     If sortY Then
-                        sortedY(counter.c142bc75dc975d24f21cbc2d3bf3732ff) = yValue
-                        sortedYRows(counter.c142bc75dc975d24f21cbc2d3bf3732ff) = rowIndex
+                        sortedY(counter.Count) = yValue
+                        sortedYRows(counter.Count) = rowIndex
                     End If
 
                     With stats(group)
-                        .c88928f915d7583e2649a99221c58e728 += 1
-                        .c0b4c7760eb05eca1e993266b94bfd2a7 += xValue
-                        .ce60de715f52663d353aa66b10f9c454b += yValue
-                        .c97e63d04db660cd7548646d9156af8f2 += xValue * yValue
-                        .c1263361946712404c34b25c2f34b2a8e += xValue * xValue
-                        .ca131b048553aca538036f347c256dc43 += yValue * yValue
+                        .N += 1
+                        .TotalX += xValue
+                        .TotalY += yValue
+                        .TotalXY += xValue * yValue
+                        .TotalXX += xValue * xValue
+                        .TotalYY += yValue * yValue
                     End With
                 End If
             Next
 
             If sortX Then
-                ReDim xRanks(counter.c142bc75dc975d24f21cbc2d3bf3732ff)
-                ArraySorter.RankIndices(counter.c142bc75dc975d24f21cbc2d3bf3732ff, sortedX, xRanks)
+                ReDim xRanks(counter.Count)
+                ArraySorter.RankIndices(counter.Count, sortedX, xRanks)
             End If
 
             If sortY Then
-                ReDim yRanks(counter.c142bc75dc975d24f21cbc2d3bf3732ff)
-                ArraySorter.RankIndices(counter.c142bc75dc975d24f21cbc2d3bf3732ff, sortedY, yRanks)
+                ReDim yRanks(counter.Count)
+                ArraySorter.RankIndices(counter.Count, sortedY, yRanks)
             End If
 
             If worker.CancellationPending Then Exit Sub
@@ -1181,14 +1181,14 @@ Namespace Reporting
             'zero out the group statistics
             For group = 0 To numGroups
                 With stats(group)
-                    .c88928f915d7583e2649a99221c58e728 = 0
-                    .c0b4c7760eb05eca1e993266b94bfd2a7 = 0.0
-                    .ce60de715f52663d353aa66b10f9c454b = 0.0
-                    .c97e63d04db660cd7548646d9156af8f2 = 0.0
-                    .c1263361946712404c34b25c2f34b2a8e = 0.0
-                    .ca131b048553aca538036f347c256dc43 = 0.0
-                    .ce29c33727abdf9eeddf1bfabdb7af7ae = 0.0
-                    .cb6f75f4ee5da7ea84234feaf39754242 = 0.0
+                    .N = 0
+                    .TotalX = 0.0
+                    .TotalY = 0.0
+                    .TotalXY = 0.0
+                    .TotalXX = 0.0
+                    .TotalYY = 0.0
+                    .UnusedTotal1 = 0.0
+                    .UnusedTotal2 = 0.0
                 End With
             Next
 
@@ -1201,7 +1201,7 @@ Namespace Reporting
             sortY = False
             unusedFlag = False
 
-            counter.c142bc75dc975d24f21cbc2d3bf3732ff = 0
+            counter.Count = 0
 
             If sortX Then
                 ReDim sortedX(numPoints)
@@ -1226,22 +1226,22 @@ Namespace Reporting
                 If group = 0 Then group = 1
 
                 If xValue <> -1.7E+308 And yValue <> -1.7E+308 Then
-                    counter.c142bc75dc975d24f21cbc2d3bf3732ff += 1
+                    counter.Count += 1
                     If sortX Then
-                        sortedX(counter.c142bc75dc975d24f21cbc2d3bf3732ff) = xValue
-                        sortedXRows(counter.c142bc75dc975d24f21cbc2d3bf3732ff) = rowIndex
+                        sortedX(counter.Count) = xValue
+                        sortedXRows(counter.Count) = rowIndex
                     End If
                     If sortY Then
-                        sortedY(counter.c142bc75dc975d24f21cbc2d3bf3732ff) = yValue
-                        sortedYRows(counter.c142bc75dc975d24f21cbc2d3bf3732ff) = rowIndex
+                        sortedY(counter.Count) = yValue
+                        sortedYRows(counter.Count) = rowIndex
                     End If
                     With stats(group)
-                        .c88928f915d7583e2649a99221c58e728 += 1
-                        .c0b4c7760eb05eca1e993266b94bfd2a7 += xValue
-                        .ce60de715f52663d353aa66b10f9c454b += yValue
-                        .c97e63d04db660cd7548646d9156af8f2 += xValue * yValue
-                        .c1263361946712404c34b25c2f34b2a8e += xValue * xValue
-                        .ca131b048553aca538036f347c256dc43 += yValue * yValue
+                        .N += 1
+                        .TotalX += xValue
+                        .TotalY += yValue
+                        .TotalXY += xValue * yValue
+                        .TotalXX += xValue * xValue
+                        .TotalYY += yValue * yValue
                     End With
 
                     'sum the direction vectors, average them later
@@ -1448,7 +1448,7 @@ Namespace Reporting
 
             unusedFlag = False
 
-            counter.c142bc75dc975d24f21cbc2d3bf3732ff = 0
+            counter.Count = 0
 
             If sortX Then
                 ReDim sortedX(numPoints)
@@ -1477,25 +1477,25 @@ Namespace Reporting
                 If group = 0 Then group = 1
 
                 If xValue <> -1.7E+308 And yValue <> -1.7E+308 Then
-                    counter.c142bc75dc975d24f21cbc2d3bf3732ff = counter.c142bc75dc975d24f21cbc2d3bf3732ff + 1
+                    counter.Count = counter.Count + 1
 
                     If sortX Then
-                        sortedX(counter.c142bc75dc975d24f21cbc2d3bf3732ff) = xValue
-                        sortedXRows(counter.c142bc75dc975d24f21cbc2d3bf3732ff) = rowIndex
+                        sortedX(counter.Count) = xValue
+                        sortedXRows(counter.Count) = rowIndex
                     End If
 
                     If sortY Then
-                        sortedY(counter.c142bc75dc975d24f21cbc2d3bf3732ff) = yValue
-                        sortedYRows(counter.c142bc75dc975d24f21cbc2d3bf3732ff) = rowIndex
+                        sortedY(counter.Count) = yValue
+                        sortedYRows(counter.Count) = rowIndex
                     End If
 
                     With stats(group)
-                        .c88928f915d7583e2649a99221c58e728 = .c88928f915d7583e2649a99221c58e728 + 1
-                        .c0b4c7760eb05eca1e993266b94bfd2a7 = .c0b4c7760eb05eca1e993266b94bfd2a7 + xValue
-                        .ce60de715f52663d353aa66b10f9c454b = .ce60de715f52663d353aa66b10f9c454b + yValue
-                        .c97e63d04db660cd7548646d9156af8f2 = .c97e63d04db660cd7548646d9156af8f2 + (xValue * yValue)
-                        .c1263361946712404c34b25c2f34b2a8e = .c1263361946712404c34b25c2f34b2a8e + (xValue * xValue)
-                        .ca131b048553aca538036f347c256dc43 = .ca131b048553aca538036f347c256dc43 + (yValue * yValue)
+                        .N = .N + 1
+                        .TotalX = .TotalX + xValue
+                        .TotalY = .TotalY + yValue
+                        .TotalXY = .TotalXY + (xValue * yValue)
+                        .TotalXX = .TotalXX + (xValue * xValue)
+                        .TotalYY = .TotalYY + (yValue * yValue)
                     End With
                 End If
             Next

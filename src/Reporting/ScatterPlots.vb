@@ -384,14 +384,14 @@ Partial Module ScatterPlots
     End Structure
 
     <Serializable()> Structure GroupStatistics
-        Dim c0b4c7760eb05eca1e993266b94bfd2a7 As Double
-        Dim c1263361946712404c34b25c2f34b2a8e As Double
-        Dim c88928f915d7583e2649a99221c58e728 As Integer
-        Dim c97e63d04db660cd7548646d9156af8f2 As Double
-        Dim ca131b048553aca538036f347c256dc43 As Double
-        Dim cb6f75f4ee5da7ea84234feaf39754242 As Double
-        Dim ce29c33727abdf9eeddf1bfabdb7af7ae As Double
-        Dim ce60de715f52663d353aa66b10f9c454b As Double
+        Dim TotalX As Double
+        Dim TotalXX As Double
+        Dim N As Integer
+        Dim TotalXY As Double
+        Dim TotalYY As Double
+        Dim UnusedTotal2 As Double
+        Dim UnusedTotal1 As Double
+        Dim TotalY As Double
         Dim Count As Integer
         Dim SumX As Double
         Dim SumXX As Double
@@ -1467,7 +1467,7 @@ Partial Module ScatterPlots
     End Structure
 
     <Serializable()> Structure SliceCounter
-        Dim c142bc75dc975d24f21cbc2d3bf3732ff As Integer
+        Dim Count As Integer
         Dim Num As Integer
     End Structure
 
