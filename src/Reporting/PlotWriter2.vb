@@ -510,7 +510,7 @@ Module PlotWriter2
                 Dim spacing As Double = If(.NMajor > 1, .XMajor(2) - .XMajor(1), high - low)
                 .Format.NumDecimals = If(axis.Scale = 2 OrElse spacing >= 1 OrElse spacing <= 0, 0, CInt(Math.Ceiling(-Math.Log10(spacing) - 0.000000001)))
             End If
-            .Format.c71ab737ba43c27871cb9ee614cf112b0()
+            .Format.UpdateFormatString()
             ReDim .RefLab(.NMajor)
             For i As Integer = 1 To .NMajor
                 .RefLab(i) = Format(If(axis.Scale = 2, logBase ^ .XMajor(i), .XMajor(i)), .Format.OutNumberFormatString)

@@ -12,7 +12,7 @@ Namespace Reporting
             Dim rowIndex, xIntsOnly, yIntsOnly, firstRow, group, point As Integer
             Dim xMin, xMax, yMin, yMax As Double
 
-            labels.c47220991fccaae72dc4658ccf2322dd2()
+            labels.Reset()
 
             plotIn.SPL.Labels = DirectCast(labels.Clone(), ScatterPlots.LabelSubstitutesType)
 
@@ -81,9 +81,9 @@ Namespace Reporting
             Dim yValue As Double
             Dim commentIndex As Integer
 
-            plot.Meta.cece52caa8bd58ff0c8649637cc8e17c0(plot.PD.Orientation)
+            plot.Meta.SetOrientation(plot.PD.Orientation)
 
-            plot.PD.c0185d3d3b167029fca4d233eb6979518()
+            plot.PD.SetDefaults()
 
             If FileHelper.c8c2fdd92637b180d1cc492db69196b43(plotIn.SPL.MetaFileName) Then FileHelper.c07fc2e1670ef3af8f4b40c31c2fe1442(plotIn.SPL.MetaFileName)
             plot.MFName = plotIn.SPL.MetaFileName
@@ -2884,7 +2884,7 @@ Namespace Reporting
 
             ' This is called after NumDecimals is settled and before OutNumberFormatString is read
             ' below.
-            plot.MagnitudeLabelFormat.c71ab737ba43c27871cb9ee614cf112b0()
+            plot.MagnitudeLabelFormat.UpdateFormatString()
             For circle = firstCircle To plot.NumMagnitudeCircles
 
                 If plot.MagnitudeType = 1 Then
@@ -2991,7 +2991,7 @@ Namespace Reporting
                     Else
                         plot.ReferenceCircleLabelFormat.NumDecimals = plot.ReferenceCircleLabelFormat.NumCustomDecimals
                     End If
-                    plot.ReferenceCircleLabelFormat.c71ab737ba43c27871cb9ee614cf112b0()
+                    plot.ReferenceCircleLabelFormat.UpdateFormatString()
 
             End Select
 

@@ -440,7 +440,7 @@ Partial Module ScatterPlots
             Initialize()
         End Sub
 
-        Friend Sub c47220991fccaae72dc4658ccf2322dd2()
+        Friend Sub Reset()
             Initialize()
         End Sub
     End Structure
@@ -1010,7 +1010,7 @@ Partial Module ScatterPlots
             End If
         End Sub
 
-        Friend Sub cece52caa8bd58ff0c8649637cc8e17c0(ByVal orientation As Integer)
+        Friend Sub SetOrientation(ByVal orientation As Integer)
             Initialize(orientation)
         End Sub
     End Structure
@@ -1028,13 +1028,13 @@ Partial Module ScatterPlots
             NumCustomDecimals = customDecimals
             DecimalsAuto = customDecimals <= 0
             NumDecimals = customDecimals
-            c71ab737ba43c27871cb9ee614cf112b0()
+            UpdateFormatString()
         End Sub
 
         ''' <summary>
         ''' Rebuilds OutNumberFormatString from the decimals settings.
         ''' </summary>
-        Friend Sub c71ab737ba43c27871cb9ee614cf112b0()
+        Friend Sub UpdateFormatString()
             If Not DecimalsAuto Then NumDecimals = NumCustomDecimals
             OutNumberFormatString = If(DecimalsAuto, "G", "F" & Math.Max(NumDecimals, 0).ToString)
         End Sub
@@ -1244,7 +1244,7 @@ Partial Module ScatterPlots
             Reset()
         End Sub
 
-        Friend Sub c0185d3d3b167029fca4d233eb6979518()
+        Friend Sub SetDefaults()
             Reset()
         End Sub
     End Structure
