@@ -32,7 +32,7 @@ Module AxisUtil
         Return AxisScale(value, scale, logBaseId)
     End Function
 
-    Function ca22ef457126bb1e85a2b626ccdc68c01(ByVal value As Double, ByVal scale As Integer, ByVal logBaseId As Integer) As Double
+    Function ToWorldValue(ByVal value As Double, ByVal scale As Integer, ByVal logBaseId As Integer) As Double
         Return AxisScale(value, scale, logBaseId)
     End Function
 
@@ -42,7 +42,7 @@ Module AxisUtil
         Return CInt(255 * (100 - percent) / 100)
     End Function
 
-    Function c0b095c79c62b24a28ca5ac542f3f2b7a(ByVal transparency As Double) As Integer
+    Function TransparencyToAlpha(ByVal transparency As Double) As Integer
         Return ToTransparency(transparency)
     End Function
 
@@ -95,7 +95,7 @@ Module AxisUtil
         SetAxisRange(first, second, minValue, maxValue)
     End Sub
 
-    Sub ca2b7e85a0cbbb2e9d2fa7a3a7e159de1(ByRef first As ScatterPlots.AxisParmsType, ByRef second As ScatterPlots.AxisParmsType, ByVal minValue As Double, ByVal maxValue As Double)
+    Sub SetAxisPairRange(ByRef first As ScatterPlots.AxisParmsType, ByRef second As ScatterPlots.AxisParmsType, ByVal minValue As Double, ByVal maxValue As Double)
         SetAxisRange(first, second, minValue, maxValue)
     End Sub
 
@@ -110,7 +110,7 @@ Module AxisUtil
         second.LogBaseIdOpposite = first.LogBaseId
     End Sub
 
-    Sub c3bf783d4e8bcc343af99aa1f88521212(ByRef first As ScatterPlots.AxisParmsType, ByRef second As ScatterPlots.AxisParmsType)
+    Sub PairAxes(ByRef first As ScatterPlots.AxisParmsType, ByRef second As ScatterPlots.AxisParmsType)
         SyncAxes(first, second)
     End Sub
 
@@ -173,7 +173,7 @@ Module AxisUtil
         Return CreateMetafile(fileName)
     End Function
 
-    Function cb740bd7afadfaf83aa66eaee49058d4c(ByVal fileName As String) As Metafile
+    Function NewMetafile(ByVal fileName As String) As Metafile
         Return CreateMetafile(fileName)
     End Function
 
@@ -210,7 +210,7 @@ Module AxisUtil
         SetupExtraLines(numLines, lines, addEnds, vertical1, vertical2, horizontal1, horizontal2)
     End Sub
 
-    Sub c24e1aadce334eec5378ca47147037b5f(ByRef numLines As Double, ByRef lines() As ScatterPlots.ExtraLineStructure, ByRef addEnds() As ScatterPlots.LineAddEndsType, ByVal vertical1 As ScatterPlots.Line1Type, ByVal vertical2 As ScatterPlots.Line1Type, ByVal horizontal1 As ScatterPlots.Line1Type, ByVal horizontal2 As ScatterPlots.Line1Type)
+    Sub AddExtraLines(ByRef numLines As Double, ByRef lines() As ScatterPlots.ExtraLineStructure, ByRef addEnds() As ScatterPlots.LineAddEndsType, ByVal vertical1 As ScatterPlots.Line1Type, ByVal vertical2 As ScatterPlots.Line1Type, ByVal horizontal1 As ScatterPlots.Line1Type, ByVal horizontal2 As ScatterPlots.Line1Type)
         SetupExtraLines(numLines, lines, addEnds, vertical1, vertical2, horizontal1, horizontal2)
     End Sub
 
@@ -249,7 +249,7 @@ Module AxisUtil
         DrawText(text, width, height, x, y, alignment, g)
     End Sub
 
-    Sub c8be345ae97a9b7c4f7e8911c73ab89bf(ByVal text As ScatterPlots.TextLineStructure, ByVal width As Single, ByVal height As Single, ByVal x As Single, ByVal y As Single, ByVal alignment As Integer, ByRef g As Graphics)
+    Sub WriteTextLine(ByVal text As ScatterPlots.TextLineStructure, ByVal width As Single, ByVal height As Single, ByVal x As Single, ByVal y As Single, ByVal alignment As Integer, ByRef g As Graphics)
         DrawText(text, width, height, x, y, alignment, g)
     End Sub
 
@@ -284,7 +284,7 @@ Module AxisUtil
         Return RandomValue(low, high, wholeOnly <> 0)
     End Function
 
-    Function c08c2932286bed3807cd8bfc1160cb782(ByVal low As Double, ByVal high As Double, ByVal wholeOnly As Boolean) As Double
+    Function RandomBetween(ByVal low As Double, ByVal high As Double, ByVal wholeOnly As Boolean) As Double
         Return RandomValue(low, high, wholeOnly)
     End Function
 

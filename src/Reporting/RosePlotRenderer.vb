@@ -48,7 +48,7 @@ Namespace Reporting
 
                         If limits.Custom Then
                             ' yIntsOnly is passed as a Boolean, nonzero meaning True.
-                            .Y = AxisUtil.c08c2932286bed3807cd8bfc1160cb782(yMin, yMax, yIntsOnly <> 0)
+                            .Y = AxisUtil.RandomBetween(yMin, yMax, yIntsOnly <> 0)
                         Else
                             ' Sample angles grow with the group and the row. For 2 groups of 3
                             ' points, group 1 row 2 gives 1*2*567/6 = 189, and group 2 row 5 gives
@@ -90,7 +90,7 @@ Namespace Reporting
 
             ' All drawing goes through gr into this metafile. A Nothing result ends the sub with
             ' MFName already set.
-            Using mf As System.Drawing.Imaging.Metafile = AxisUtil.cb740bd7afadfaf83aa66eaee49058d4c(plot.MFName)
+            Using mf As System.Drawing.Imaging.Metafile = AxisUtil.NewMetafile(plot.MFName)
 
                 If IsNothing(mf) Then
                     Exit Sub
@@ -101,8 +101,8 @@ Namespace Reporting
                     gr.TextRenderingHint = CType(ReportSettings.c39e33c964c7f1275d301700125c0b809, System.Drawing.Text.TextRenderingHint)
 
                     'initialize the axes first
-                    AxisUtil.c3bf783d4e8bcc343af99aa1f88521212(plot.Axis(2), plot.Axis(0))
-                    AxisUtil.c3bf783d4e8bcc343af99aa1f88521212(plot.Axis(3), plot.Axis(1))
+                    AxisUtil.PairAxes(plot.Axis(2), plot.Axis(0))
+                    AxisUtil.PairAxes(plot.Axis(3), plot.Axis(1))
                     AxisDrawer.cad850ce2810fcd52a344404918aa6b6e(2, plot.Axis(2))
                     AxisDrawer.cad850ce2810fcd52a344404918aa6b6e(3, plot.Axis(3))
                     AxisDrawer.cad850ce2810fcd52a344404918aa6b6e(0, plot.Axis(0))
@@ -221,8 +221,8 @@ Namespace Reporting
                     plot.PD.LogScale(plot.PD.iX) = plot.Axis(2).Scale
                     plot.PD.LogScale(plot.PD.iY) = plot.Axis(0).Scale
 
-                    AxisUtil.ca2b7e85a0cbbb2e9d2fa7a3a7e159de1(plot.Axis(2), plot.Axis(3), xMin, xMax)
-                    AxisUtil.ca2b7e85a0cbbb2e9d2fa7a3a7e159de1(plot.Axis(0), plot.Axis(1), yMin, yMax)
+                    AxisUtil.SetAxisPairRange(plot.Axis(2), plot.Axis(3), xMin, xMax)
+                    AxisUtil.SetAxisPairRange(plot.Axis(0), plot.Axis(1), yMin, yMax)
 
                     'load up the labels
                     PlotWriter2.c4f6bfb85a921df068b5a70d257c8a2fd(plot.Axis(2).Label, plotIn.SPL)
@@ -278,7 +278,7 @@ Namespace Reporting
                     AxisDrawer.c92662a0f2a696c69f12d1cf14ae7df81(plot.Axis(3), axisText, gr)
                     AxisDrawer.c92662a0f2a696c69f12d1cf14ae7df81(plot.Axis(2), axisText, gr)
 
-                    AxisUtil.c24e1aadce334eec5378ca47147037b5f(plot.NumExtraLines, plot.ExtraLines, plot.ExtraLineAddEnds, plot.GridLine1(0), plot.GridLine2(0), plot.GridLine1(1), plot.GridLine2(1))
+                    AxisUtil.AddExtraLines(plot.NumExtraLines, plot.ExtraLines, plot.ExtraLineAddEnds, plot.GridLine1(0), plot.GridLine2(0), plot.GridLine1(1), plot.GridLine2(1))
                     '********************************************************************
                     'set up legend info
 
@@ -573,8 +573,8 @@ Namespace Reporting
                     ' Valid is 0 or 1, so the product is nonzero only for an active reference with
                     ' numeric X and Y.
                     If .Active * .Valid Then
-                        xWorld = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(CDbl(plot.ExtraSymbols.Ref(symbolIndex).LocationX), plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-                        yWorld = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(CDbl(plot.ExtraSymbols.Ref(symbolIndex).LocationY), plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+                        xWorld = AxisUtil.ToWorldValue(CDbl(plot.ExtraSymbols.Ref(symbolIndex).LocationX), plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+                        yWorld = AxisUtil.ToWorldValue(CDbl(plot.ExtraSymbols.Ref(symbolIndex).LocationY), plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
 
                         xPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(xWorld, xWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
                         yPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(yWorld, yWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
@@ -678,8 +678,8 @@ Namespace Reporting
                     If worker.CancellationPending Then Exit Sub
                 End If
                 With points(rowIndex)
-                    xValue = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(.X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-                    yValue = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(.Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+                    xValue = AxisUtil.ToWorldValue(.X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+                    yValue = AxisUtil.ToWorldValue(.Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
 
                     group = Math.Abs(.Group)
                 End With
@@ -730,10 +730,10 @@ Namespace Reporting
             '*********************************************************************************
             'set up where the min radius is
 
-            yMinWorld = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(plot.Axis(0).Ref.Minimum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
-            xMinWorld = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(plot.Axis(2).Ref.Minimum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-            yMaxWorld = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(plot.Axis(0).Ref.Maximum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
-            xMaxWorld = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+            yMinWorld = AxisUtil.ToWorldValue(plot.Axis(0).Ref.Minimum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+            xMinWorld = AxisUtil.ToWorldValue(plot.Axis(2).Ref.Minimum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+            yMaxWorld = AxisUtil.ToWorldValue(plot.Axis(0).Ref.Maximum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+            xMaxWorld = AxisUtil.ToWorldValue(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
             yMinPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(yMinWorld, yMinWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
             yMaxPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(yMaxWorld, yMaxWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
             xMinPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(xMinWorld, xMinWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
@@ -1219,8 +1219,8 @@ Namespace Reporting
                     If worker.CancellationPending Then Exit Sub
                 End If
                 With points(rowIndex)
-                    xValue = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(.X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-                    yValue = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(.Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+                    xValue = AxisUtil.ToWorldValue(.X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+                    yValue = AxisUtil.ToWorldValue(.Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
                     group = Math.Abs(.Group)
                 End With
                 If group = 0 Then group = 1
@@ -1273,10 +1273,10 @@ Namespace Reporting
                 Exit Sub
             End If
 
-            yMinWorld = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(plot.Axis(0).Ref.Minimum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
-            xMinWorld = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(plot.Axis(2).Ref.Minimum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-            yMaxWorld = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(plot.Axis(0).Ref.Maximum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
-            xMaxWorld = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+            yMinWorld = AxisUtil.ToWorldValue(plot.Axis(0).Ref.Minimum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+            xMinWorld = AxisUtil.ToWorldValue(plot.Axis(2).Ref.Minimum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+            yMaxWorld = AxisUtil.ToWorldValue(plot.Axis(0).Ref.Maximum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+            xMaxWorld = AxisUtil.ToWorldValue(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
 
             yMinPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(yMinWorld, yMinWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
             yMaxPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(yMaxWorld, yMaxWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
@@ -1470,8 +1470,8 @@ Namespace Reporting
                 End If
 
                 With points(rowIndex)
-                    xValue = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(.X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-                    yValue = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(.Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+                    xValue = AxisUtil.ToWorldValue(.X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+                    yValue = AxisUtil.ToWorldValue(.Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
                     group = Math.Abs(.Group)
                 End With
                 If group = 0 Then group = 1
@@ -1504,10 +1504,10 @@ Namespace Reporting
                 Exit Sub
             End If
 
-            yMinWorld = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(plot.Axis(0).Ref.Minimum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
-            xMinWorld = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(plot.Axis(2).Ref.Minimum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-            yMaxWorld = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(plot.Axis(0).Ref.Maximum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
-            xMaxWorld = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+            yMinWorld = AxisUtil.ToWorldValue(plot.Axis(0).Ref.Minimum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+            xMinWorld = AxisUtil.ToWorldValue(plot.Axis(2).Ref.Minimum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+            yMaxWorld = AxisUtil.ToWorldValue(plot.Axis(0).Ref.Maximum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+            xMaxWorld = AxisUtil.ToWorldValue(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
             yMinPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(yMinWorld, yMinWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
             yMaxPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(yMaxWorld, yMaxWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
             xMinPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(xMinWorld, xMinWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
@@ -2010,7 +2010,7 @@ Namespace Reporting
                 fillFormat.Fill.Bounds.Width = pieSize
                 fillFormat.Fill.Bounds.X = pieLeft
                 fillFormat.Fill.Bounds.Y = pieTop
-                PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.c0b095c79c62b24a28ca5ac542f3f2b7a(fillFormat.Transparency), 1, fillFormat.Fill, brush)
+                PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.TransparencyToAlpha(fillFormat.Transparency), 1, fillFormat.Fill, brush)
 
                 gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
 
@@ -2049,7 +2049,7 @@ Namespace Reporting
                     border.Fill.Bounds.Y = pieTop
                 End If
 
-                PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.c0b095c79c62b24a28ca5ac542f3f2b7a(border.Transparency), 1, border.Fill, brush)
+                PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.TransparencyToAlpha(border.Transparency), 1, border.Fill, brush)
                 ' The pen is built from the border brush, so the gradient bounds set above also
                 ' apply to the outline.
                 pen = New System.Drawing.Pen(brush, border.Style.Width)
@@ -2128,7 +2128,7 @@ Namespace Reporting
                 fillFormat.Fill.Bounds.X = pieLeft
                 fillFormat.Fill.Bounds.Y = pieTop
 
-                PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.c0b095c79c62b24a28ca5ac542f3f2b7a(fillFormat.Transparency), 1, fillFormat.Fill, brush)
+                PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.TransparencyToAlpha(fillFormat.Transparency), 1, fillFormat.Fill, brush)
 
                 gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
 
@@ -2167,7 +2167,7 @@ Namespace Reporting
                     border.Fill.Bounds.Y = pieTop
                 End If
 
-                PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.c0b095c79c62b24a28ca5ac542f3f2b7a(border.Transparency), 1, border.Fill, brush)
+                PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.TransparencyToAlpha(border.Transparency), 1, border.Fill, brush)
                 pen = New System.Drawing.Pen(brush, border.Style.Width)
                 PlotWriter2.cf34e0ef2a26ead3ec2a22125dd26da3b(border.Style.Pattern.PatternChoice, pen)
                 Using pen
@@ -2355,7 +2355,7 @@ Namespace Reporting
             fill.Bounds.X = left - (lineWidth / 2.0)
             fill.Bounds.Y = top - (lineWidth / 2.0)
 
-            PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.c0b095c79c62b24a28ca5ac542f3f2b7a(plot.ReferenceCircle.Group(0).Transparency), 1, fill, brush)
+            PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.TransparencyToAlpha(plot.ReferenceCircle.Group(0).Transparency), 1, fill, brush)
             gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
 
             bounds = New System.Drawing.RectangleF(left, top, diameter, diameter)
@@ -2414,7 +2414,7 @@ Namespace Reporting
                     fill.Bounds.X = left - (lineWidth / 2.0)
                     fill.Bounds.Y = top - (lineWidth / 2.0)
 
-                    PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.c0b095c79c62b24a28ca5ac542f3f2b7a(plot.MagnitudeCircles.Group(0).Transparency), 1, fill, brush)
+                    PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.TransparencyToAlpha(plot.MagnitudeCircles.Group(0).Transparency), 1, fill, brush)
                     gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
 
                     bounds = New System.Drawing.RectangleF(left, top, diameter, diameter)
@@ -2487,7 +2487,7 @@ Namespace Reporting
                 ' startX and startY are passed ByRef and may be moved out to the base ring.
                 ComputeRadialLinePoints(plot, angle, radius, startX, startY, endX, endY)
 
-                PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.c0b095c79c62b24a28ca5ac542f3f2b7a(plot.RadialAxesLine.Group(0).Transparency), 1, fill, brush)
+                PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.TransparencyToAlpha(plot.RadialAxesLine.Group(0).Transparency), 1, fill, brush)
                 gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
 
                 bounds = New System.Drawing.RectangleF(left, top, diameter, diameter)
@@ -2580,7 +2580,7 @@ Namespace Reporting
                 ComputeTickPoints(plot, angle, radius, centerX, centerY, innerOffset, innerX, innerY)
                 ComputeTickPoints(plot, angle, radius, centerX, centerY, outerOffset, outerX, outerY)
 
-                PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.c0b095c79c62b24a28ca5ac542f3f2b7a(plot.ReferenceCircleMajorTickmarkFormat.Transparency), 1, fill, brush)
+                PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.TransparencyToAlpha(plot.ReferenceCircleMajorTickmarkFormat.Transparency), 1, fill, brush)
                 gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
 
                 bounds = New System.Drawing.RectangleF(left, top, diameter, diameter)
@@ -2667,7 +2667,7 @@ Namespace Reporting
                     ComputeTickPoints(plot, angle, radius, centerX, centerY, innerOffset, innerX, innerY)
                     ComputeTickPoints(plot, angle, radius, centerX, centerY, outerOffset, outerX, outerY)
 
-                    PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.c0b095c79c62b24a28ca5ac542f3f2b7a(plot.ReferenceCircleMinorTickmarkFormat.Transparency), 1, fill, brush)
+                    PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.TransparencyToAlpha(plot.ReferenceCircleMinorTickmarkFormat.Transparency), 1, fill, brush)
                     gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
 
                     bounds = New System.Drawing.RectangleF(left, top, diameter, diameter)
@@ -2833,7 +2833,7 @@ Namespace Reporting
 
                 ComputeRadialLinePoints(plot, labelAngle, radius, startX, startY, endX, endY)
 
-                PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.c0b095c79c62b24a28ca5ac542f3f2b7a(plot.MagnitudeLine.Group(0).Transparency), 1, fill, brush)
+                PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.TransparencyToAlpha(plot.MagnitudeLine.Group(0).Transparency), 1, fill, brush)
                 gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
 
                 bounds = New System.Drawing.RectangleF(left, top, diameter, diameter)
@@ -2912,7 +2912,7 @@ Namespace Reporting
 
                 ComputeLabelPosition(labelAngle, radius, centerX, centerY, textWidth, textHeight, plot.MagnitudeLabelShiftHorizontal, plot.MagnitudeLabelShiftVertical, labelX, labelY)
 
-                AxisUtil.c8be345ae97a9b7c4f7e8911c73ab89bf(labelText, textWidth, textHeight, CInt(labelX), CInt(labelY), 1, gr)
+                AxisUtil.WriteTextLine(labelText, textWidth, textHeight, CInt(labelX), CInt(labelY), 1, gr)
             Next
         End Sub
 
@@ -3052,7 +3052,7 @@ Namespace Reporting
                 ' value written there.
                 ComputeLabelPosition(tickAngle + plot.ReferenceAngle, radius, centerX, centerY, textWidth, textHeight, 0, 0, labelX, labelY)
 
-                AxisUtil.c8be345ae97a9b7c4f7e8911c73ab89bf(labelText, textWidth, textHeight, CInt(labelX), CInt(labelY), 1, gr)
+                AxisUtil.WriteTextLine(labelText, textWidth, textHeight, CInt(labelX), CInt(labelY), 1, gr)
             Next
 
         End Sub
@@ -3297,7 +3297,7 @@ Namespace Reporting
             fill.Bounds.Width = diameter + lineWidth
             fill.Bounds.X = left - (lineWidth / 2.0)
             fill.Bounds.Y = top - (lineWidth / 2.0)
-            PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.c0b095c79c62b24a28ca5ac542f3f2b7a(line.Transparency), 1, fill, brush)
+            PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.TransparencyToAlpha(line.Transparency), 1, fill, brush)
             gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
             bounds = New System.Drawing.RectangleF(left, top, diameter, diameter)
 
