@@ -19,7 +19,7 @@ Module PlotMath
         Return ToPixel(value, world, intercept, slope)
     End Function
 
-    Function c674af25bfeedcbf76318740d51e0420e(ByVal value As Double, ByVal world As Double, ByVal intercept As Double, ByVal slope As Double) As Double
+    Function WorldToPixel(ByVal value As Double, ByVal world As Double, ByVal intercept As Double, ByVal slope As Double) As Double
         Return ToPixel(value, world, intercept, slope)
     End Function
 
@@ -40,7 +40,7 @@ Module PlotMath
         ComputeSlopeIntercept(minValue, maxValue, pixel1, pixel2, intercept, slope)
     End Sub
 
-    Sub c1eba0be73dbe58f5516a872bbc586323(ByVal minValue As Double, ByVal maxValue As Double, ByVal pixel1 As Double, ByVal pixel2 As Double, ByRef intercept As Double, ByRef slope As Double)
+    Sub MapRangeToPixels(ByVal minValue As Double, ByVal maxValue As Double, ByVal pixel1 As Double, ByVal pixel2 As Double, ByRef intercept As Double, ByRef slope As Double)
         ComputeSlopeIntercept(minValue, maxValue, pixel1, pixel2, intercept, slope)
     End Sub
 
@@ -95,7 +95,7 @@ Module PlotMath
         MeasureText(text, width, height, g)
     End Sub
 
-    Sub c6f9c6cfcb788dfd7bccc8c66698940dc(ByVal text As ScatterPlots.TextLineStructure, ByRef width As Single, ByRef height As Single, ByRef g As Graphics)
+    Sub GetTextSize(ByVal text As ScatterPlots.TextLineStructure, ByRef width As Single, ByRef height As Single, ByRef g As Graphics)
         MeasureText(text, width, height, g)
     End Sub
 
@@ -153,7 +153,7 @@ Module PlotMath
     End Sub
 
     ''' <summary>The layout of a rose plot (see LayOutPlot).</summary>
-    Sub cea16cbd9a57512547fe928ba1d9a4269(ByRef plot As ScatterPlots.RosePlotType, ByRef g As Graphics)
+    Sub ComputeRoseLayout(ByRef plot As ScatterPlots.RosePlotType, ByRef g As Graphics)
         Dim margins() As Double = Array.ConvertAll(plot.PD.Margin, Function(m) CDbl(m))
         LayOutPlot(plot.Meta, plot.Axis, plot.Labs, plot.Legend, margins, plot.PD.DataWidth, plot.PD.DataHeight, g)
     End Sub

@@ -305,7 +305,7 @@ Namespace Reporting
                     '********************************************************************
                     'set up meta parms
 
-                    PlotMath.cea16cbd9a57512547fe928ba1d9a4269(plot, gr)
+                    PlotMath.ComputeRoseLayout(plot, gr)
 
                     Dim innerLeft, innerRight, innerTop, innerBottom As Integer
 
@@ -335,8 +335,8 @@ Namespace Reporting
                     '********************************************************************
                     'intercept and slope of axes map values to world coordinates
 
-                    PlotMath.c1eba0be73dbe58f5516a872bbc586323(plot.Meta.Min(plot.Meta.iY), plot.Meta.Max(plot.Meta.iY), plot.Meta.AxisLoc(3), plot.Meta.AxisLoc(2), plot.Meta.Intercept(plot.Meta.iY), plot.Meta.Slope(plot.Meta.iY))
-                    PlotMath.c1eba0be73dbe58f5516a872bbc586323(plot.Meta.Min(plot.Meta.iX), plot.Meta.Max(plot.Meta.iX), plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.Intercept(plot.Meta.iX), plot.Meta.Slope(plot.Meta.iX))
+                    PlotMath.MapRangeToPixels(plot.Meta.Min(plot.Meta.iY), plot.Meta.Max(plot.Meta.iY), plot.Meta.AxisLoc(3), plot.Meta.AxisLoc(2), plot.Meta.Intercept(plot.Meta.iY), plot.Meta.Slope(plot.Meta.iY))
+                    PlotMath.MapRangeToPixels(plot.Meta.Min(plot.Meta.iX), plot.Meta.Max(plot.Meta.iX), plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.Intercept(plot.Meta.iX), plot.Meta.Slope(plot.Meta.iX))
 
                     ' Each paired axis copies the same intercept and slope. Later code maps world
                     ' coordinates through Axis(2) and Axis(0) only and relies on them matching
@@ -576,8 +576,8 @@ Namespace Reporting
                         xWorld = AxisUtil.ToWorldValue(CDbl(plot.ExtraSymbols.Ref(symbolIndex).LocationX), plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
                         yWorld = AxisUtil.ToWorldValue(CDbl(plot.ExtraSymbols.Ref(symbolIndex).LocationY), plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
 
-                        xPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(xWorld, xWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-                        yPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(yWorld, yWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+                        xPixel = PlotMath.WorldToPixel(xWorld, xWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+                        yPixel = PlotMath.WorldToPixel(yWorld, yWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
 
                         PlotShapeDrawer.cd8d3f2b71349b0f2ecbb11e9e9d1abc4(plot.ExtraSymbols.Group(symbolIndex), xPixel, yPixel, gr)
                     End If
@@ -734,10 +734,10 @@ Namespace Reporting
             xMinWorld = AxisUtil.ToWorldValue(plot.Axis(2).Ref.Minimum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
             yMaxWorld = AxisUtil.ToWorldValue(plot.Axis(0).Ref.Maximum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
             xMaxWorld = AxisUtil.ToWorldValue(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-            yMinPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(yMinWorld, yMinWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
-            yMaxPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(yMaxWorld, yMaxWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
-            xMinPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(xMinWorld, xMinWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-            xMaxPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(xMaxWorld, xMaxWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+            yMinPixel = PlotMath.WorldToPixel(yMinWorld, yMinWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+            yMaxPixel = PlotMath.WorldToPixel(yMaxWorld, yMaxWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+            xMinPixel = PlotMath.WorldToPixel(xMinWorld, xMinWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+            xMaxPixel = PlotMath.WorldToPixel(xMaxWorld, xMaxWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
 
             unusedZero1 = 0
 
@@ -1102,8 +1102,8 @@ Namespace Reporting
                     originY = 50.0F
                     ' The rose centre is world point 50,50, mapped to pixels through the X and Y
                     ' axis lines.
-                    pixelX = PlotMath.c674af25bfeedcbf76318740d51e0420e(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-                    pixelY = PlotMath.c674af25bfeedcbf76318740d51e0420e(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+                    pixelX = PlotMath.WorldToPixel(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+                    pixelY = PlotMath.WorldToPixel(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
 
                     'offset of the point from the origin
                     barResult = ComputeBarPoint(offsetX, offsetY, CSng(yValue), symbolRadius, stackOffset, startAngle, endAngle, plot.Direction, plot.ReferenceAngle)
@@ -1278,10 +1278,10 @@ Namespace Reporting
             yMaxWorld = AxisUtil.ToWorldValue(plot.Axis(0).Ref.Maximum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
             xMaxWorld = AxisUtil.ToWorldValue(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
 
-            yMinPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(yMinWorld, yMinWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
-            yMaxPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(yMaxWorld, yMaxWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
-            xMinPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(xMinWorld, xMinWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-            xMaxPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(xMaxWorld, xMaxWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+            yMinPixel = PlotMath.WorldToPixel(yMinWorld, yMinWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+            yMaxPixel = PlotMath.WorldToPixel(yMaxWorld, yMaxWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+            xMinPixel = PlotMath.WorldToPixel(xMinWorld, xMinWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+            xMaxPixel = PlotMath.WorldToPixel(xMaxWorld, xMaxWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
 
             If worker.CancellationPending Then
                 Exit Sub
@@ -1328,8 +1328,8 @@ Namespace Reporting
                         'the rose origin is at 50,50 in world coordinates
                         originX = 50.0F
                         originY = 50.0F
-                        pixelX = PlotMath.c674af25bfeedcbf76318740d51e0420e(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-                        pixelY = PlotMath.c674af25bfeedcbf76318740d51e0420e(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+                        pixelX = PlotMath.WorldToPixel(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+                        pixelY = PlotMath.WorldToPixel(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
 
                         barResult = ComputeBarPoint(offsetX, offsetY, CSng(meanAngles(groupIndex)), symbolRadius, stackOffset, startAngle, endAngle, plot.Direction, plot.ReferenceAngle)
 
@@ -1361,8 +1361,8 @@ Namespace Reporting
                         originX = 50.0F
                         originY = 50.0F
 
-                        centerX = PlotMath.c674af25bfeedcbf76318740d51e0420e(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-                        centerY = PlotMath.c674af25bfeedcbf76318740d51e0420e(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+                        centerX = PlotMath.WorldToPixel(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+                        centerY = PlotMath.WorldToPixel(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
 
                         ' With histogram petals the line starts on the base ring, so it does not
                         ' cross the empty centre.
@@ -1508,10 +1508,10 @@ Namespace Reporting
             xMinWorld = AxisUtil.ToWorldValue(plot.Axis(2).Ref.Minimum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
             yMaxWorld = AxisUtil.ToWorldValue(plot.Axis(0).Ref.Maximum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
             xMaxWorld = AxisUtil.ToWorldValue(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-            yMinPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(yMinWorld, yMinWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
-            yMaxPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(yMaxWorld, yMaxWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
-            xMinPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(xMinWorld, xMinWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-            xMaxPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(xMaxWorld, xMaxWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+            yMinPixel = PlotMath.WorldToPixel(yMinWorld, yMinWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+            yMaxPixel = PlotMath.WorldToPixel(yMaxWorld, yMaxWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+            xMinPixel = PlotMath.WorldToPixel(xMinWorld, xMinWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+            xMaxPixel = PlotMath.WorldToPixel(xMaxWorld, xMaxWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
             unusedZero1 = 0
 
             If worker.CancellationPending Then
@@ -1708,8 +1708,8 @@ Namespace Reporting
             originX = 50.0F
             originY = 50.0F
 
-            centerX = PlotMath.c674af25bfeedcbf76318740d51e0420e(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-            centerY = PlotMath.c674af25bfeedcbf76318740d51e0420e(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+            centerX = PlotMath.WorldToPixel(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+            centerY = PlotMath.WorldToPixel(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
 
             '*********************************************************************************
             'draw the rose here
@@ -2893,7 +2893,7 @@ Namespace Reporting
                     labelText.Text = Format(maxValue * circle / plot.NumMagnitudeCircles, plot.MagnitudeLabelFormat.OutNumberFormatString)
                 End If
 
-                PlotMath.c6f9c6cfcb788dfd7bccc8c66698940dc(labelText, textWidth, textHeight, gr)
+                PlotMath.GetTextSize(labelText, textWidth, textHeight, gr)
 
                 Select Case plot.InteriorObjects
                     Case 2
@@ -3030,7 +3030,7 @@ Namespace Reporting
                 labelText.VertAlign(0) = 0
 
                 'measure the string to find how far out along the radius it goes
-                PlotMath.c6f9c6cfcb788dfd7bccc8c66698940dc(labelText, textWidth, textHeight, gr)
+                PlotMath.GetTextSize(labelText, textWidth, textHeight, gr)
 
                 Select Case plot.Direction
                     Case 0
@@ -3590,8 +3590,8 @@ Namespace Reporting
             Dim originY As Single = 50.0F
 
             'the origin is always at 50,50 in world coordinates
-            centerX = PlotMath.c674af25bfeedcbf76318740d51e0420e(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-            centerY = PlotMath.c674af25bfeedcbf76318740d51e0420e(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+            centerX = PlotMath.WorldToPixel(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+            centerY = PlotMath.WorldToPixel(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
 
             DrawReferenceCircle(plot, centerX, centerY, gr)
 
@@ -3604,8 +3604,8 @@ Namespace Reporting
             Dim originY As Single = 50.0F
 
             'the origin is always at 50,50 in world coordinates
-            centerX = PlotMath.c674af25bfeedcbf76318740d51e0420e(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-            centerY = PlotMath.c674af25bfeedcbf76318740d51e0420e(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+            centerX = PlotMath.WorldToPixel(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+            centerY = PlotMath.WorldToPixel(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
 
             DrawMagnitudeCircles(plot, centerX, centerY, gr)
 
@@ -3618,8 +3618,8 @@ Namespace Reporting
             Dim originY As Single = 50.0F
 
             'the origin is always at 50,50 in world coordinates
-            centerX = PlotMath.c674af25bfeedcbf76318740d51e0420e(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-            centerY = PlotMath.c674af25bfeedcbf76318740d51e0420e(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+            centerX = PlotMath.WorldToPixel(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+            centerY = PlotMath.WorldToPixel(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
 
             DrawRadialAxes(plot, centerX, centerY, gr)
         End Sub
@@ -3631,8 +3631,8 @@ Namespace Reporting
             Dim originY As Single = 50.0F
 
             'the origin is always at 50,50 in world coordinates
-            centerX = PlotMath.c674af25bfeedcbf76318740d51e0420e(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-            centerY = PlotMath.c674af25bfeedcbf76318740d51e0420e(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+            centerX = PlotMath.WorldToPixel(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+            centerY = PlotMath.WorldToPixel(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
 
             DrawMajorTickmarks(plot, centerX, centerY, gr)
 
@@ -3645,8 +3645,8 @@ Namespace Reporting
             Dim originY As Single = 50.0F
 
             'the origin is always at 50,50 in world coordinates
-            centerX = PlotMath.c674af25bfeedcbf76318740d51e0420e(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-            centerY = PlotMath.c674af25bfeedcbf76318740d51e0420e(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+            centerX = PlotMath.WorldToPixel(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+            centerY = PlotMath.WorldToPixel(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
 
             ' The minor tick angles divide by the major count, so the minor ticks need at least
             ' one major.
@@ -3661,8 +3661,8 @@ Namespace Reporting
             Dim originY As Single = 50.0F
 
             'the origin is always at 50,50 in world coordinates
-            centerX = PlotMath.c674af25bfeedcbf76318740d51e0420e(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-            centerY = PlotMath.c674af25bfeedcbf76318740d51e0420e(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+            centerX = PlotMath.WorldToPixel(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+            centerY = PlotMath.WorldToPixel(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
 
             DrawReferenceCircleLabels(plot, centerX, centerY, gr)
 
