@@ -329,7 +329,7 @@ Partial Module BoxPlotRendering
 
     ''' <summary>A group's symbol; a small black circle when the set has none.</summary>
     Private Function SymbolOf(ByVal symbols As ScatterPlots.SymbolGroupsStructure, ByVal group As Integer) As ScatterPlots.SymbolStructure
-        If symbols.Group IsNot Nothing Then Return PlotShapeDrawer.ca120e72210e0001279fb78c6336caa78(group, symbols)
+        If symbols.Group IsNot Nothing Then Return PlotShapeDrawer.GroupSymbol(group, symbols)
         Dim symbol As ScatterPlots.SymbolStructure
         symbol.Initialize(0, Color.Black)
         Return symbol

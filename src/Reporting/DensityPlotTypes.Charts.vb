@@ -183,7 +183,7 @@ Partial Module DensityPlotTypes
             Next
         End Using
         If slot <> 1 Then Exit Sub
-        Dim flagged As ScatterPlots.SymbolStructure = PlotShapeDrawer.ca120e72210e0001279fb78c6336caa78(2, symbols)
+        Dim flagged As ScatterPlots.SymbolStructure = PlotShapeDrawer.GroupSymbol(2, symbols)
         Dim text As ScatterPlots.TextLineStructure
         text.Initialize()
         For i As Integer = 1 To n

@@ -66,7 +66,7 @@ Partial Module ForestPlot
                 For i As Integer = 1 To numRows
                     With input.XYData(i)
                         If .Y = Missing Then Continue For
-                        Dim symbol As ScatterPlots.SymbolStructure = PlotShapeDrawer.ca120e72210e0001279fb78c6336caa78(Math.Max(.Grp1, 1), symbols)
+                        Dim symbol As ScatterPlots.SymbolStructure = PlotShapeDrawer.GroupSymbol(Math.Max(.Grp1, 1), symbols)
                         Dim y As Single = CSng((numRows + 1 - i) * yAxis.Slope + yAxis.Intercept)
                         If .YLow <> Missing AndAlso .YHigh <> Missing Then
                             Using pen As New Pen(Color.FromArgb(symbol.Fill.Color), 1.5F)

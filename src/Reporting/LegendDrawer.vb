@@ -207,7 +207,7 @@ Module LegendDrawer
             Dim symbol As ScatterPlots.SymbolStructure
             Dim swatch As Single
             If symbols.Group IsNot Nothing Then
-                symbol = PlotShapeDrawer.ca120e72210e0001279fb78c6336caa78(group, symbols)
+                symbol = PlotShapeDrawer.GroupSymbol(group, symbols)
                 swatch = PlotWriter2.CalcSymbolWidth(symbol, g)
             Else
                 swatch = textHeight

@@ -46,7 +46,7 @@ Module LineStyles
     End Sub
 
     Function GetSymInfoBoxPlot(ByVal group As Integer, ByVal symbols As ScatterPlots.SymbolGroupsStructure) As ScatterPlots.SymbolStructure
-        Return PlotShapeDrawer.ca120e72210e0001279fb78c6336caa78(group, symbols)
+        Return PlotShapeDrawer.GroupSymbol(group, symbols)
     End Function
 
     ''' <summary>

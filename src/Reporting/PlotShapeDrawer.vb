@@ -41,7 +41,7 @@ Module PlotShapeDrawer
         Return ExtractFillGroup(group, fills)
     End Function
 
-    Function c79ee8f68a9fdc8e6c0b8b6291b5af427(ByVal group As Integer, ByVal fills As ScatterPlots.FillGroupsStructure) As ScatterPlots.FillFormatStructure
+    Function GroupFill(ByVal group As Integer, ByVal fills As ScatterPlots.FillGroupsStructure) As ScatterPlots.FillFormatStructure
         Return ExtractFillGroup(group, fills)
     End Function
 
@@ -51,12 +51,12 @@ Module PlotShapeDrawer
         Return CType(lines.Group(StyleIndex(group, lines.FormatSource, lines.Group.Length)).Clone, ScatterPlots.LineStructure)
     End Function
 
-    Function cb9e4659f842d196ab9e516be0e10559c(ByVal group As Integer, ByVal lines As ScatterPlots.LineGroupsStructure) As ScatterPlots.LineStructure
+    Function GroupLine(ByVal group As Integer, ByVal lines As ScatterPlots.LineGroupsStructure) As ScatterPlots.LineStructure
         Return SetActiveSliceBorder(group, lines)
     End Function
 
     ''' <summary>The symbol of a group.</summary>
-    Function ca120e72210e0001279fb78c6336caa78(ByVal group As Integer, ByVal symbols As ScatterPlots.SymbolGroupsStructure) As ScatterPlots.SymbolStructure
+    Function GroupSymbol(ByVal group As Integer, ByVal symbols As ScatterPlots.SymbolGroupsStructure) As ScatterPlots.SymbolStructure
         If symbols.Group Is Nothing Then Return Nothing
         Return CType(symbols.Group(StyleIndex(group, symbols.FormatSource, symbols.Group.Length)).Clone, ScatterPlots.SymbolStructure)
     End Function
@@ -82,7 +82,7 @@ Module PlotShapeDrawer
         FillRegion(transparency, fills, x1, x2, y1, y2, g)
     End Sub
 
-    Sub c2e413048add5e499decdf89b69623e8e(ByVal transparency As Double, ByVal fills As ScatterPlots.FillGroupsStructure, ByVal x1 As Integer, ByVal x2 As Integer, ByVal y1 As Integer, ByVal y2 As Integer, ByRef g As Graphics)
+    Sub FillArea(ByVal transparency As Double, ByVal fills As ScatterPlots.FillGroupsStructure, ByVal x1 As Integer, ByVal x2 As Integer, ByVal y1 As Integer, ByVal y2 As Integer, ByRef g As Graphics)
         FillRegion(transparency, fills, x1, x2, y1, y2, g)
     End Sub
 
@@ -100,7 +100,7 @@ Module PlotShapeDrawer
     End Sub
 
     ''' <summary>DrawFrame with the frame's transparency given apart.</summary>
-    Sub cb69f1cdcfb89b4e8d8e7ef5fdfb35635(ByVal transparency As Double, ByVal frame As ScatterPlots.LineGroupsStructure, ByVal x1 As Integer, ByVal x2 As Integer, ByVal y1 As Integer, ByVal y2 As Integer, ByRef g As Graphics)
+    Sub DrawFrameAtTransparency(ByVal transparency As Double, ByVal frame As ScatterPlots.LineGroupsStructure, ByVal x1 As Integer, ByVal x2 As Integer, ByVal y1 As Integer, ByVal y2 As Integer, ByRef g As Graphics)
         If frame.Group Is Nothing Then Exit Sub
         Dim framed As ScatterPlots.LineGroupsStructure = CType(frame.Clone, ScatterPlots.LineGroupsStructure)
         framed.Group(0).Transparency = transparency
@@ -209,7 +209,7 @@ Module PlotShapeDrawer
         End Select
     End Sub
 
-    Sub c3b168451964ac7f4ef3c664136a5cee1(ByVal part As Integer, ByRef axis As ScatterPlots.AxisParmsType, ByVal meta As ScatterPlots.MetaType, ByRef g As Graphics)
+    Sub DrawAxisPart(ByVal part As Integer, ByRef axis As ScatterPlots.AxisParmsType, ByVal meta As ScatterPlots.MetaType, ByRef g As Graphics)
         DrawAxis(part, axis, meta, g)
     End Sub
 
@@ -313,7 +313,7 @@ Module PlotShapeDrawer
         PlotSymbol(symbol, x, y, g)
     End Sub
 
-    Sub cd8d3f2b71349b0f2ecbb11e9e9d1abc4(ByVal symbol As ScatterPlots.SymbolStructure, ByVal x As Single, ByVal y As Single, ByRef g As Graphics)
+    Sub DrawSymbolAt(ByVal symbol As ScatterPlots.SymbolStructure, ByVal x As Single, ByVal y As Single, ByRef g As Graphics)
         PlotSymbol(symbol, x, y, g)
     End Sub
 
@@ -350,7 +350,7 @@ Module PlotShapeDrawer
         Next
     End Sub
 
-    Sub c49743d06f3a5e80db0b66eb831b0f40d(ByVal rotated As Boolean, ByVal numLines As Integer, ByVal lines() As ScatterPlots.ActiveLineStructure, ByVal meta As ScatterPlots.MetaType, ByVal yAxis As ScatterPlots.AxisParmsType, ByVal xAxis As ScatterPlots.AxisParmsType, ByRef g As Graphics)
+    Sub DrawUserLines(ByVal rotated As Boolean, ByVal numLines As Integer, ByVal lines() As ScatterPlots.ActiveLineStructure, ByVal meta As ScatterPlots.MetaType, ByVal yAxis As ScatterPlots.AxisParmsType, ByVal xAxis As ScatterPlots.AxisParmsType, ByRef g As Graphics)
         DrawActiveLines(rotated, numLines, lines, meta, yAxis, xAxis, g)
     End Sub
 
@@ -367,7 +367,7 @@ Module PlotShapeDrawer
         AxisUtil.DrawText(comment, width, height, meta.AxisLoc(0) + across, meta.AxisLoc(2) + down, 0, g)
     End Sub
 
-    Sub c0c10bc283a54b134db61c3f16ee25a29(ByVal rotated As Boolean, ByVal comment As ScatterPlots.TextLineStructure, ByVal yAxis As ScatterPlots.AxisParmsType, ByVal xAxis As ScatterPlots.AxisParmsType, ByVal meta As ScatterPlots.MetaType, ByRef g As Graphics)
+    Sub WriteComment(ByVal rotated As Boolean, ByVal comment As ScatterPlots.TextLineStructure, ByVal yAxis As ScatterPlots.AxisParmsType, ByVal xAxis As ScatterPlots.AxisParmsType, ByVal meta As ScatterPlots.MetaType, ByRef g As Graphics)
         DrawComment(rotated, comment, yAxis, xAxis, meta, g)
     End Sub
 
@@ -392,7 +392,7 @@ Module PlotShapeDrawer
     ''' Automatic decimals for labels running from smallest to largest: enough to tell apart
     ''' values a tenth of the range apart.
     ''' </summary>
-    Sub cf562247a5c0b8281a9ac0a9b19a7eb3d(ByVal smallest As Double, ByVal largest As Double, ByRef format As ScatterPlots.NumberFormatType)
+    Sub SetAutoDecimals(ByVal smallest As Double, ByVal largest As Double, ByRef format As ScatterPlots.NumberFormatType)
         Dim spacing As Double = (largest - smallest) / 10
         format.NumDecimals = If(spacing > 0, Math.Max(0, CInt(Math.Ceiling(-Math.Log10(spacing)))), 0)
     End Sub

@@ -135,7 +135,7 @@ Module PlotWriter2
                 DrawFrame(plot, numGroups, sp.GroupName, symbols, g)
                 If contour Then DrawGridCells(data, numRows, plot.Axis(3), plot.Axis(0), g)
                 For group As Integer = 1 To If(contour, 0, numGroups)
-                    Dim symbol As ScatterPlots.SymbolStructure = PlotShapeDrawer.ca120e72210e0001279fb78c6336caa78(group, symbols)
+                    Dim symbol As ScatterPlots.SymbolStructure = PlotShapeDrawer.GroupSymbol(group, symbols)
                     Dim points As New List(Of PointF)
                     For row As Integer = 1 To numRows
                         With data(row)

@@ -313,11 +313,11 @@ Namespace Reporting
                     'draw background and frame here
 
                     If plot.PD.ShowBackgroundFill Then
-                        PlotShapeDrawer.c2e413048add5e499decdf89b69623e8e(plot.PD.BackgroundTransparency, plot.PD.BackgroundFill, 0, plot.Meta.RightEdge, 0, plot.Meta.Bottom, gr)
+                        PlotShapeDrawer.FillArea(plot.PD.BackgroundTransparency, plot.PD.BackgroundFill, 0, plot.Meta.RightEdge, 0, plot.Meta.Bottom, gr)
                     End If
 
                     If plot.PD.ShowBackgroundFrame Then
-                        PlotShapeDrawer.cb69f1cdcfb89b4e8d8e7ef5fdfb35635(plot.PD.BackgroundFrame.Group(0).Transparency, plot.PD.BackgroundFrame, 0, plot.Meta.RightEdge, 0, plot.Meta.Bottom, gr)
+                        PlotShapeDrawer.DrawFrameAtTransparency(plot.PD.BackgroundFrame.Group(0).Transparency, plot.PD.BackgroundFrame, 0, plot.Meta.RightEdge, 0, plot.Meta.Bottom, gr)
                     End If
 
                     ' iExtend indices differ from AxisLoc indices on the vertical edges: the top
@@ -329,7 +329,7 @@ Namespace Reporting
                     innerBottom = plot.Meta.AxisLoc(3) + plot.Meta.iExtend(2)
 
                     If plot.PD.ShowInteriorFill Then
-                        PlotShapeDrawer.c2e413048add5e499decdf89b69623e8e(plot.PD.InteriorTransparency, plot.PD.InteriorFill, innerLeft, innerRight, innerTop, innerBottom, gr)
+                        PlotShapeDrawer.FillArea(plot.PD.InteriorTransparency, plot.PD.InteriorFill, innerLeft, innerRight, innerTop, innerBottom, gr)
                     End If
 
                     '********************************************************************
@@ -360,10 +360,10 @@ Namespace Reporting
                         Exit Sub
                     End If
 
-                    PlotShapeDrawer.c3b168451964ac7f4ef3c664136a5cee1(-1, plot.Axis(0), plot.Meta, gr)
-                    PlotShapeDrawer.c3b168451964ac7f4ef3c664136a5cee1(-1, plot.Axis(1), plot.Meta, gr)
-                    PlotShapeDrawer.c3b168451964ac7f4ef3c664136a5cee1(-1, plot.Axis(2), plot.Meta, gr)
-                    PlotShapeDrawer.c3b168451964ac7f4ef3c664136a5cee1(-1, plot.Axis(3), plot.Meta, gr)
+                    PlotShapeDrawer.DrawAxisPart(-1, plot.Axis(0), plot.Meta, gr)
+                    PlotShapeDrawer.DrawAxisPart(-1, plot.Axis(1), plot.Meta, gr)
+                    PlotShapeDrawer.DrawAxisPart(-1, plot.Axis(2), plot.Meta, gr)
+                    PlotShapeDrawer.DrawAxisPart(-1, plot.Axis(3), plot.Meta, gr)
 
                     Dim orderStep, drawItem, commentLine As Integer
 
@@ -397,7 +397,7 @@ Namespace Reporting
 
                                 If plot.NumLines <= 0 Then Continue For
 
-                                Call PlotShapeDrawer.c49743d06f3a5e80db0b66eb831b0f40d(False, plot.NumLines, plot.Line, plot.Meta,
+                                Call PlotShapeDrawer.DrawUserLines(False, plot.NumLines, plot.Line, plot.Meta,
                                                                                         plot.Axis(0), plot.Axis(2), gr)
 
                             Case 3
@@ -463,7 +463,7 @@ Namespace Reporting
                                 For commentLine = 1 To plot.Labs.NumComments
                                     ' Comments have no show flag; every comment 1..NumComments is
                                     ' drawn when item 4 comes up.
-                                    PlotShapeDrawer.c0c10bc283a54b134db61c3f16ee25a29(False, plot.Labs.Comments(commentLine), plot.Axis(0), plot.Axis(3), plot.Meta, gr)
+                                    PlotShapeDrawer.WriteComment(False, plot.Labs.Comments(commentLine), plot.Axis(0), plot.Axis(3), plot.Meta, gr)
                                 Next
 
                             Case 6
@@ -579,7 +579,7 @@ Namespace Reporting
                         xPixel = PlotMath.WorldToPixel(xWorld, xWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
                         yPixel = PlotMath.WorldToPixel(yWorld, yWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
 
-                        PlotShapeDrawer.cd8d3f2b71349b0f2ecbb11e9e9d1abc4(plot.ExtraSymbols.Group(symbolIndex), xPixel, yPixel, gr)
+                        PlotShapeDrawer.DrawSymbolAt(plot.ExtraSymbols.Group(symbolIndex), xPixel, yPixel, gr)
                     End If
                 End With
 
@@ -1120,7 +1120,7 @@ Namespace Reporting
 
                     If drawItem = 1 Then
                         ' The symbol is drawn at the unrounded position.
-                        If plot.Symbols.ShowSymbols = 1 Then PlotShapeDrawer.cd8d3f2b71349b0f2ecbb11e9e9d1abc4(PlotShapeDrawer.ca120e72210e0001279fb78c6336caa78(group, plot.Symbols), pixelX, pixelY, gr)
+                        If plot.Symbols.ShowSymbols = 1 Then PlotShapeDrawer.DrawSymbolAt(PlotShapeDrawer.GroupSymbol(group, plot.Symbols), pixelX, pixelY, gr)
                     End If
                 End If
 
@@ -1336,7 +1336,7 @@ Namespace Reporting
                         pixelX += offsetX
                         pixelY += offsetY
 
-                        If plot.ShowMeanSymbols = 1 Then PlotShapeDrawer.cd8d3f2b71349b0f2ecbb11e9e9d1abc4(PlotShapeDrawer.ca120e72210e0001279fb78c6336caa78(group, plot.MeanSymbols), pixelX, pixelY, gr)
+                        If plot.ShowMeanSymbols = 1 Then PlotShapeDrawer.DrawSymbolAt(PlotShapeDrawer.GroupSymbol(group, plot.MeanSymbols), pixelX, pixelY, gr)
                     End If
                 Next
             End If
@@ -1383,7 +1383,7 @@ Namespace Reporting
                         lineEndY = centerY + offsetY
 
                         ' Line style comes from the group's entry in MeanLines.
-                        If plot.ShowMeanLines = 1 Then DrawMeanLine(plot, PlotShapeDrawer.cb9e4659f842d196ab9e516be0e10559c(group, plot.MeanLines.Line), lineStartX, lineStartY, lineEndX, lineEndY, gr)
+                        If plot.ShowMeanLines = 1 Then DrawMeanLine(plot, PlotShapeDrawer.GroupLine(group, plot.MeanLines.Line), lineStartX, lineStartY, lineEndX, lineEndY, gr)
                     End If
                 Next
 
@@ -1948,7 +1948,7 @@ Namespace Reporting
             Dim brushMode As Integer = 1
 
             If plot.ShowInteriorObjectsFills Then
-                fillFormat = PlotShapeDrawer.c79ee8f68a9fdc8e6c0b8b6291b5af427(group, plot.InteriorObjectsFills)
+                fillFormat = PlotShapeDrawer.GroupFill(group, plot.InteriorObjectsFills)
                 fillFormat.Fill.IsColorBar = False
             End If
 
@@ -1960,7 +1960,7 @@ Namespace Reporting
             Dim pen As System.Drawing.Pen
 
             If plot.ShowInteriorObjectsBorders Then
-                border = PlotShapeDrawer.cb9e4659f842d196ab9e516be0e10559c(group, plot.InteriorObjectsBorders.Line)
+                border = PlotShapeDrawer.GroupLine(group, plot.InteriorObjectsBorders.Line)
                 ' Group-sourced borders take their colour from the fill: group 0 for a single-base
                 ' fill, otherwise the group's own fill when the group number is within the
                 ' settings limit.
@@ -2075,12 +2075,12 @@ Namespace Reporting
             Dim brushMode As Integer = 1
 
             If plot.ShowInteriorObjectsFills Then
-                fillFormat = PlotShapeDrawer.c79ee8f68a9fdc8e6c0b8b6291b5af427(group, plot.InteriorObjectsFills)
+                fillFormat = PlotShapeDrawer.GroupFill(group, plot.InteriorObjectsFills)
                 fillFormat.Fill.IsColorBar = False
             End If
 
             If plot.ShowInteriorObjectsBorders Then
-                border = PlotShapeDrawer.cb9e4659f842d196ab9e516be0e10559c(group, plot.InteriorObjectsBorders.Line)
+                border = PlotShapeDrawer.GroupLine(group, plot.InteriorObjectsBorders.Line)
                 border.Fill.IsColorBar = False
             End If
 
@@ -2874,7 +2874,7 @@ Namespace Reporting
             ' Automatic decimals need a real range; a single value or none gets 0 decimals.
             If plot.MagnitudeLabelFormat.DecimalsAuto Then
                 If largest > smallest Then
-                    PlotShapeDrawer.cf562247a5c0b8281a9ac0a9b19a7eb3d(smallest, largest, plot.MagnitudeLabelFormat)
+                    PlotShapeDrawer.SetAutoDecimals(smallest, largest, plot.MagnitudeLabelFormat)
                 Else
                     plot.MagnitudeLabelFormat.NumDecimals = 0
                 End If
@@ -2984,7 +2984,7 @@ Namespace Reporting
                 Case Else
                     If plot.ReferenceCircleLabelFormat.DecimalsAuto Then
                         If largest > smallest Then
-                            PlotShapeDrawer.cf562247a5c0b8281a9ac0a9b19a7eb3d(smallest, largest, plot.ReferenceCircleLabelFormat)
+                            PlotShapeDrawer.SetAutoDecimals(smallest, largest, plot.ReferenceCircleLabelFormat)
                         Else
                             plot.ReferenceCircleLabelFormat.NumDecimals = 0
                         End If
