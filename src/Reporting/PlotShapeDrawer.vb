@@ -121,8 +121,8 @@ Module PlotShapeDrawer
         Dim pen As New Pen(brush, Math.Max(line.Style.Width, 1))
         brush.Dispose()
         PlotWriter2.SetLineStyle(line.Style.Pattern.PatternChoice, pen)
-        PlotWriter2.c4e13d6decdcfbc2f39f42c0bdf866dbf(0, line.Style.BeginArrow, pen)
-        PlotWriter2.c4e13d6decdcfbc2f39f42c0bdf866dbf(1, line.Style.EndArrow, pen)
+        PlotWriter2.SetLineCap(0, line.Style.BeginArrow, pen)
+        PlotWriter2.SetLineCap(1, line.Style.EndArrow, pen)
         Return pen
     End Function
 

@@ -323,7 +323,7 @@ Module PlotWriter2
         result = If(valid, value, Missing)
     End Sub
 
-    Sub c9bd242a6a2daade2fd100512f01d9133(ByVal value As Double, ByVal scale As Integer, ByVal minValue As Double, ByVal maxValue As Double, ByRef result As Double, ByRef valid As Boolean)
+    Sub CheckAxisValue(ByVal value As Double, ByVal scale As Integer, ByVal minValue As Double, ByVal maxValue As Double, ByRef result As Double, ByRef valid As Boolean)
         CheckValue(value, scale, minValue, maxValue, result, valid)
     End Sub
 
@@ -370,7 +370,7 @@ Module PlotWriter2
         SubstituteLabel(label, sp)
     End Sub
 
-    Sub c4f6bfb85a921df068b5a70d257c8a2fd(ByRef label As ScatterPlots.TextLineStructure, ByVal sp As ScatterPlots.SpInParmsType)
+    Sub SubstituteLabelText(ByRef label As ScatterPlots.TextLineStructure, ByVal sp As ScatterPlots.SpInParmsType)
         SubstituteLabel(label, sp)
     End Sub
 
@@ -385,7 +385,7 @@ Module PlotWriter2
         RestoreLabel(label)
     End Sub
 
-    Sub ca9370da11c757c5308fb5017e0144ded(ByRef label As ScatterPlots.TextLineStructure)
+    Sub RestoreLabelText(ByRef label As ScatterPlots.TextLineStructure)
         RestoreLabel(label)
     End Sub
 
@@ -415,7 +415,7 @@ Module PlotWriter2
         DrawHorizontalTitle(left, right, plotLeft, plotRight, location, slot, label, g)
     End Sub
 
-    Sub c3badc0a26adcba4d38ced8b61387e250(ByVal left As Integer, ByVal right As Integer, ByVal plotLeft As Integer, ByVal plotRight As Integer, ByVal location As Integer, ByVal slot As Integer, ByVal label As ScatterPlots.TextLineStructure, ByRef g As Graphics)
+    Sub WriteHorizontalTitle(ByVal left As Integer, ByVal right As Integer, ByVal plotLeft As Integer, ByVal plotRight As Integer, ByVal location As Integer, ByVal slot As Integer, ByVal label As ScatterPlots.TextLineStructure, ByRef g As Graphics)
         DrawHorizontalTitle(left, right, plotLeft, plotRight, location, slot, label, g)
     End Sub
 
@@ -439,7 +439,7 @@ Module PlotWriter2
         DrawVerticalTitle(location, top, bottom, slot, label, g)
     End Sub
 
-    Sub ceb6bd1686b192203adc794baacffbcfd(ByVal location As Integer, ByVal top As Integer, ByVal bottom As Integer, ByVal slot As Integer, ByVal label As ScatterPlots.TextLineStructure, ByRef g As Graphics)
+    Sub WriteVerticalTitle(ByVal location As Integer, ByVal top As Integer, ByVal bottom As Integer, ByVal slot As Integer, ByVal label As ScatterPlots.TextLineStructure, ByRef g As Graphics)
         DrawVerticalTitle(location, top, bottom, slot, label, g)
     End Sub
 
@@ -537,7 +537,7 @@ Module PlotWriter2
         ComputeAxisFormat(axis)
     End Sub
 
-    Sub cd77c8597db25cb0f9989046a7941ac15(ByRef axis As ScatterPlots.AxisParmsType)
+    Sub FormatAxis(ByRef axis As ScatterPlots.AxisParmsType)
         ComputeAxisFormat(axis)
     End Sub
 
@@ -578,7 +578,7 @@ Module PlotWriter2
         End Select
     End Sub
 
-    Sub c574113205df24dd7779dc2a5fdda61e1(ByVal alpha As Integer, ByVal drawMode As Integer, ByVal fill As ScatterPlots.FillStructure, ByRef brush As Brush)
+    Sub SetFillBrush(ByVal alpha As Integer, ByVal drawMode As Integer, ByVal fill As ScatterPlots.FillStructure, ByRef brush As Brush)
         SetBgFillBrush(alpha, drawMode, fill, brush)
     End Sub
 
@@ -587,12 +587,12 @@ Module PlotWriter2
         pen.DashStyle = If(pattern >= 0 AndAlso pattern <= 4, CType(pattern, DashStyle), DashStyle.Solid)
     End Sub
 
-    Sub cf34e0ef2a26ead3ec2a22125dd26da3b(ByVal pattern As Integer, ByRef pen As Pen)
+    Sub SetDashPattern(ByVal pattern As Integer, ByRef pen As Pen)
         SetLineStyle(pattern, pen)
     End Sub
 
     ''' <summary>The cap (a LineCap value, e.g. 20 an arrow) of the start (lineEnd 0) or end of a line.</summary>
-    Sub c4e13d6decdcfbc2f39f42c0bdf866dbf(ByVal lineEnd As Integer, ByVal cap As Integer, ByRef pen As Pen)
+    Sub SetLineCap(ByVal lineEnd As Integer, ByVal cap As Integer, ByRef pen As Pen)
         If Not [Enum].IsDefined(GetType(LineCap), cap) Then cap = LineCap.Flat
         If lineEnd = 0 Then pen.StartCap = CType(cap, LineCap) Else pen.EndCap = CType(cap, LineCap)
     End Sub

@@ -155,10 +155,10 @@ Namespace Reporting
 
                     For row = 1 To plotIn.SPL.NumRows
                         With plotIn.XYData(row)
-                            PlotWriter2.c9bd242a6a2daade2fd100512f01d9133(.X, xScale, xMinPlot, xMaxPlot, xValue, xValid)
+                            PlotWriter2.CheckAxisValue(.X, xScale, xMinPlot, xMaxPlot, xValue, xValid)
                             ' Y is given the widest bounds, so only X is limited to the plot range
                             ' of Axis(3).
-                            PlotWriter2.c9bd242a6a2daade2fd100512f01d9133(.Y, yScale, -1.0E+308, 1.0E+308, yValue, yValid)
+                            PlotWriter2.CheckAxisValue(.Y, yScale, -1.0E+308, 1.0E+308, yValue, yValid)
                         End With
 
                         If yValid And xValid Then
@@ -225,29 +225,29 @@ Namespace Reporting
                     AxisUtil.SetAxisPairRange(plot.Axis(0), plot.Axis(1), yMin, yMax)
 
                     'load up the labels
-                    PlotWriter2.c4f6bfb85a921df068b5a70d257c8a2fd(plot.Axis(2).Label, plotIn.SPL)
-                    PlotWriter2.c4f6bfb85a921df068b5a70d257c8a2fd(plot.Axis(3).Label, plotIn.SPL)
+                    PlotWriter2.SubstituteLabelText(plot.Axis(2).Label, plotIn.SPL)
+                    PlotWriter2.SubstituteLabelText(plot.Axis(3).Label, plotIn.SPL)
 
-                    PlotWriter2.c4f6bfb85a921df068b5a70d257c8a2fd(plot.Axis(0).Label, plotIn.SPL)
-                    PlotWriter2.c4f6bfb85a921df068b5a70d257c8a2fd(plot.Axis(1).Label, plotIn.SPL)
+                    PlotWriter2.SubstituteLabelText(plot.Axis(0).Label, plotIn.SPL)
+                    PlotWriter2.SubstituteLabelText(plot.Axis(1).Label, plotIn.SPL)
 
-                    PlotWriter2.c4f6bfb85a921df068b5a70d257c8a2fd(plot.Labs.Title1(2), plotIn.SPL)
-                    PlotWriter2.c4f6bfb85a921df068b5a70d257c8a2fd(plot.Labs.Title2(2), plotIn.SPL)
-                    PlotWriter2.c4f6bfb85a921df068b5a70d257c8a2fd(plot.Labs.Title1(3), plotIn.SPL)
-                    PlotWriter2.c4f6bfb85a921df068b5a70d257c8a2fd(plot.Labs.Title2(3), plotIn.SPL)
+                    PlotWriter2.SubstituteLabelText(plot.Labs.Title1(2), plotIn.SPL)
+                    PlotWriter2.SubstituteLabelText(plot.Labs.Title2(2), plotIn.SPL)
+                    PlotWriter2.SubstituteLabelText(plot.Labs.Title1(3), plotIn.SPL)
+                    PlotWriter2.SubstituteLabelText(plot.Labs.Title2(3), plotIn.SPL)
 
-                    PlotWriter2.c4f6bfb85a921df068b5a70d257c8a2fd(plot.Labs.Title1(0), plotIn.SPL)
-                    PlotWriter2.c4f6bfb85a921df068b5a70d257c8a2fd(plot.Labs.Title2(0), plotIn.SPL)
-                    PlotWriter2.c4f6bfb85a921df068b5a70d257c8a2fd(plot.Labs.Title1(1), plotIn.SPL)
-                    PlotWriter2.c4f6bfb85a921df068b5a70d257c8a2fd(plot.Labs.Title2(1), plotIn.SPL)
+                    PlotWriter2.SubstituteLabelText(plot.Labs.Title1(0), plotIn.SPL)
+                    PlotWriter2.SubstituteLabelText(plot.Labs.Title2(0), plotIn.SPL)
+                    PlotWriter2.SubstituteLabelText(plot.Labs.Title1(1), plotIn.SPL)
+                    PlotWriter2.SubstituteLabelText(plot.Labs.Title2(1), plotIn.SPL)
 
                     Dim comment As Integer
                     For comment = 1 To plot.Labs.NumComments
-                        PlotWriter2.c4f6bfb85a921df068b5a70d257c8a2fd(plot.Labs.Comments(comment), plotIn.SPL)
+                        PlotWriter2.SubstituteLabelText(plot.Labs.Comments(comment), plotIn.SPL)
                     Next
 
-                    PlotWriter2.c4f6bfb85a921df068b5a70d257c8a2fd(plot.Legend.Label, plotIn.SPL)
-                    PlotWriter2.c4f6bfb85a921df068b5a70d257c8a2fd(plot.Legend.Label2, plotIn.SPL)
+                    PlotWriter2.SubstituteLabelText(plot.Legend.Label, plotIn.SPL)
+                    PlotWriter2.SubstituteLabelText(plot.Legend.Label2, plotIn.SPL)
 
                     If worker.CancellationPending Then
                         Exit Sub
@@ -256,10 +256,10 @@ Namespace Reporting
                     '********************************************************************
                     'scale all the axes here
 
-                    PlotWriter2.cd77c8597db25cb0f9989046a7941ac15(plot.Axis(0))
-                    PlotWriter2.cd77c8597db25cb0f9989046a7941ac15(plot.Axis(1))
-                    PlotWriter2.cd77c8597db25cb0f9989046a7941ac15(plot.Axis(2))
-                    PlotWriter2.cd77c8597db25cb0f9989046a7941ac15(plot.Axis(3))
+                    PlotWriter2.FormatAxis(plot.Axis(0))
+                    PlotWriter2.FormatAxis(plot.Axis(1))
+                    PlotWriter2.FormatAxis(plot.Axis(2))
+                    PlotWriter2.FormatAxis(plot.Axis(3))
 
                     'save off results in meta parms
                     plot.Meta.Max(plot.Meta.iX) = plot.Axis(2).Ref.Maximum
@@ -445,17 +445,17 @@ Namespace Reporting
                                 '***********************************************************************
                                 'draw main titles here
 
-                                PlotWriter2.c3badc0a26adcba4d38ced8b61387e250(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title1(2), 2, plot.Labs.Title1(2), gr)
-                                PlotWriter2.c3badc0a26adcba4d38ced8b61387e250(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title2(2), 2, plot.Labs.Title2(2), gr)
+                                PlotWriter2.WriteHorizontalTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title1(2), 2, plot.Labs.Title1(2), gr)
+                                PlotWriter2.WriteHorizontalTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title2(2), 2, plot.Labs.Title2(2), gr)
 
-                                PlotWriter2.c3badc0a26adcba4d38ced8b61387e250(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title1(3), 3, plot.Labs.Title1(3), gr)
-                                PlotWriter2.c3badc0a26adcba4d38ced8b61387e250(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title2(3), 3, plot.Labs.Title2(3), gr)
+                                PlotWriter2.WriteHorizontalTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title1(3), 3, plot.Labs.Title1(3), gr)
+                                PlotWriter2.WriteHorizontalTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title2(3), 3, plot.Labs.Title2(3), gr)
 
-                                PlotWriter2.ceb6bd1686b192203adc794baacffbcfd(plot.Meta.Title1(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Labs.Title1(0), gr)
-                                PlotWriter2.ceb6bd1686b192203adc794baacffbcfd(plot.Meta.Title2(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Labs.Title2(0), gr)
+                                PlotWriter2.WriteVerticalTitle(plot.Meta.Title1(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Labs.Title1(0), gr)
+                                PlotWriter2.WriteVerticalTitle(plot.Meta.Title2(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Labs.Title2(0), gr)
 
-                                PlotWriter2.ceb6bd1686b192203adc794baacffbcfd(plot.Meta.Title1(1), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 1, plot.Labs.Title1(1), gr)
-                                PlotWriter2.ceb6bd1686b192203adc794baacffbcfd(plot.Meta.Title2(1), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 1, plot.Labs.Title2(1), gr)
+                                PlotWriter2.WriteVerticalTitle(plot.Meta.Title1(1), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 1, plot.Labs.Title1(1), gr)
+                                PlotWriter2.WriteVerticalTitle(plot.Meta.Title2(1), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 1, plot.Labs.Title2(1), gr)
 
                             Case 4
                                 '***********************************************************************
@@ -519,32 +519,32 @@ Namespace Reporting
             '********************************************************************
             'free memory not needed anymore
 
-            PlotWriter2.ca9370da11c757c5308fb5017e0144ded(plot.Axis(2).Label)
+            PlotWriter2.RestoreLabelText(plot.Axis(2).Label)
             ' These calls mirror the label calls made before scaling and run only when drawing
             ' reached the end without cancelling.
-            PlotWriter2.ca9370da11c757c5308fb5017e0144ded(plot.Axis(3).Label)
+            PlotWriter2.RestoreLabelText(plot.Axis(3).Label)
 
-            PlotWriter2.ca9370da11c757c5308fb5017e0144ded(plot.Axis(0).Label)
-            PlotWriter2.ca9370da11c757c5308fb5017e0144ded(plot.Axis(1).Label)
+            PlotWriter2.RestoreLabelText(plot.Axis(0).Label)
+            PlotWriter2.RestoreLabelText(plot.Axis(1).Label)
 
-            PlotWriter2.ca9370da11c757c5308fb5017e0144ded(plot.Labs.Title1(2))
-            PlotWriter2.ca9370da11c757c5308fb5017e0144ded(plot.Labs.Title2(2))
+            PlotWriter2.RestoreLabelText(plot.Labs.Title1(2))
+            PlotWriter2.RestoreLabelText(plot.Labs.Title2(2))
 
-            PlotWriter2.ca9370da11c757c5308fb5017e0144ded(plot.Labs.Title1(3))
-            PlotWriter2.ca9370da11c757c5308fb5017e0144ded(plot.Labs.Title2(3))
+            PlotWriter2.RestoreLabelText(plot.Labs.Title1(3))
+            PlotWriter2.RestoreLabelText(plot.Labs.Title2(3))
 
-            PlotWriter2.ca9370da11c757c5308fb5017e0144ded(plot.Labs.Title1(0))
-            PlotWriter2.ca9370da11c757c5308fb5017e0144ded(plot.Labs.Title2(0))
+            PlotWriter2.RestoreLabelText(plot.Labs.Title1(0))
+            PlotWriter2.RestoreLabelText(plot.Labs.Title2(0))
 
-            PlotWriter2.ca9370da11c757c5308fb5017e0144ded(plot.Labs.Title1(1))
-            PlotWriter2.ca9370da11c757c5308fb5017e0144ded(plot.Labs.Title2(1))
+            PlotWriter2.RestoreLabelText(plot.Labs.Title1(1))
+            PlotWriter2.RestoreLabelText(plot.Labs.Title2(1))
 
             For commentIndex = 1 To plot.Labs.NumComments
-                PlotWriter2.ca9370da11c757c5308fb5017e0144ded(plot.Labs.Comments(commentIndex))
+                PlotWriter2.RestoreLabelText(plot.Labs.Comments(commentIndex))
             Next
 
-            PlotWriter2.ca9370da11c757c5308fb5017e0144ded(plot.Legend.Label)
-            PlotWriter2.ca9370da11c757c5308fb5017e0144ded(plot.Legend.Label2)
+            PlotWriter2.RestoreLabelText(plot.Legend.Label)
+            PlotWriter2.RestoreLabelText(plot.Legend.Label2)
 
         End Sub
 
@@ -2010,7 +2010,7 @@ Namespace Reporting
                 fillFormat.Fill.Bounds.Width = pieSize
                 fillFormat.Fill.Bounds.X = pieLeft
                 fillFormat.Fill.Bounds.Y = pieTop
-                PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.TransparencyToAlpha(fillFormat.Transparency), 1, fillFormat.Fill, brush)
+                PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(fillFormat.Transparency), 1, fillFormat.Fill, brush)
 
                 gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
 
@@ -2049,11 +2049,11 @@ Namespace Reporting
                     border.Fill.Bounds.Y = pieTop
                 End If
 
-                PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.TransparencyToAlpha(border.Transparency), 1, border.Fill, brush)
+                PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(border.Transparency), 1, border.Fill, brush)
                 ' The pen is built from the border brush, so the gradient bounds set above also
                 ' apply to the outline.
                 pen = New System.Drawing.Pen(brush, border.Style.Width)
-                PlotWriter2.cf34e0ef2a26ead3ec2a22125dd26da3b(border.Style.Pattern.PatternChoice, pen)
+                PlotWriter2.SetDashPattern(border.Style.Pattern.PatternChoice, pen)
                 Using pen
                     gr.DrawPie(pen, pieLeft, pieTop, pieSize, pieSize, startAngle, sweepAngle)
                 End Using
@@ -2128,7 +2128,7 @@ Namespace Reporting
                 fillFormat.Fill.Bounds.X = pieLeft
                 fillFormat.Fill.Bounds.Y = pieTop
 
-                PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.TransparencyToAlpha(fillFormat.Transparency), 1, fillFormat.Fill, brush)
+                PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(fillFormat.Transparency), 1, fillFormat.Fill, brush)
 
                 gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
 
@@ -2167,9 +2167,9 @@ Namespace Reporting
                     border.Fill.Bounds.Y = pieTop
                 End If
 
-                PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.TransparencyToAlpha(border.Transparency), 1, border.Fill, brush)
+                PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(border.Transparency), 1, border.Fill, brush)
                 pen = New System.Drawing.Pen(brush, border.Style.Width)
-                PlotWriter2.cf34e0ef2a26ead3ec2a22125dd26da3b(border.Style.Pattern.PatternChoice, pen)
+                PlotWriter2.SetDashPattern(border.Style.Pattern.PatternChoice, pen)
                 Using pen
                     cf6967735e368699cbe7eddb67a8d018b(startAngle, sweepAngle, radius, baseRadius, centerX, centerY, borderPoints)
                     gr.DrawPolygon(pen, borderPoints)
@@ -2305,7 +2305,7 @@ Namespace Reporting
 
                 ' This passes the fixed value 255 where the other fills pass the converted
                 ' transparency.
-                PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(255, 1, fill, brush)
+                PlotWriter2.SetFillBrush(255, 1, fill, brush)
                 gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
                 gr.FillPie(brush, pieLeft, pieTop, pieSize, pieSize, startAngle, sweepAngle)
             End If
@@ -2355,12 +2355,12 @@ Namespace Reporting
             fill.Bounds.X = left - (lineWidth / 2.0)
             fill.Bounds.Y = top - (lineWidth / 2.0)
 
-            PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.TransparencyToAlpha(plot.ReferenceCircle.Group(0).Transparency), 1, fill, brush)
+            PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(plot.ReferenceCircle.Group(0).Transparency), 1, fill, brush)
             gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
 
             bounds = New System.Drawing.RectangleF(left, top, diameter, diameter)
             pen = New System.Drawing.Pen(brush, lineWidth)
-            PlotWriter2.cf34e0ef2a26ead3ec2a22125dd26da3b(plot.ReferenceCircle.Group(0).Style.Pattern.PatternChoice, pen)
+            PlotWriter2.SetDashPattern(plot.ReferenceCircle.Group(0).Style.Pattern.PatternChoice, pen)
             gr.DrawEllipse(pen, bounds)
             brush.Dispose()
             pen.Dispose()
@@ -2414,12 +2414,12 @@ Namespace Reporting
                     fill.Bounds.X = left - (lineWidth / 2.0)
                     fill.Bounds.Y = top - (lineWidth / 2.0)
 
-                    PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.TransparencyToAlpha(plot.MagnitudeCircles.Group(0).Transparency), 1, fill, brush)
+                    PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(plot.MagnitudeCircles.Group(0).Transparency), 1, fill, brush)
                     gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
 
                     bounds = New System.Drawing.RectangleF(left, top, diameter, diameter)
                     pen = New System.Drawing.Pen(brush, lineWidth)
-                    PlotWriter2.cf34e0ef2a26ead3ec2a22125dd26da3b(plot.MagnitudeCircles.Group(0).Style.Pattern.PatternChoice, pen)
+                    PlotWriter2.SetDashPattern(plot.MagnitudeCircles.Group(0).Style.Pattern.PatternChoice, pen)
                     gr.DrawEllipse(pen, bounds)
                     brush.Dispose()
                     pen.Dispose()
@@ -2487,14 +2487,14 @@ Namespace Reporting
                 ' startX and startY are passed ByRef and may be moved out to the base ring.
                 ComputeRadialLinePoints(plot, angle, radius, startX, startY, endX, endY)
 
-                PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.TransparencyToAlpha(plot.RadialAxesLine.Group(0).Transparency), 1, fill, brush)
+                PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(plot.RadialAxesLine.Group(0).Transparency), 1, fill, brush)
                 gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
 
                 bounds = New System.Drawing.RectangleF(left, top, diameter, diameter)
                 pen = New System.Drawing.Pen(brush, lineWidth)
-                PlotWriter2.cf34e0ef2a26ead3ec2a22125dd26da3b(plot.RadialAxesLine.Group(0).Style.Pattern.PatternChoice, pen)
-                PlotWriter2.c4e13d6decdcfbc2f39f42c0bdf866dbf(0, plot.RadialAxesLine.Group(0).Style.BeginArrow, pen)
-                PlotWriter2.c4e13d6decdcfbc2f39f42c0bdf866dbf(1, plot.RadialAxesLine.Group(0).Style.EndArrow, pen)
+                PlotWriter2.SetDashPattern(plot.RadialAxesLine.Group(0).Style.Pattern.PatternChoice, pen)
+                PlotWriter2.SetLineCap(0, plot.RadialAxesLine.Group(0).Style.BeginArrow, pen)
+                PlotWriter2.SetLineCap(1, plot.RadialAxesLine.Group(0).Style.EndArrow, pen)
                 gr.DrawLine(pen, startX, startY, endX, endY)
                 brush.Dispose()
                 pen.Dispose()
@@ -2580,7 +2580,7 @@ Namespace Reporting
                 ComputeTickPoints(plot, angle, radius, centerX, centerY, innerOffset, innerX, innerY)
                 ComputeTickPoints(plot, angle, radius, centerX, centerY, outerOffset, outerX, outerY)
 
-                PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.TransparencyToAlpha(plot.ReferenceCircleMajorTickmarkFormat.Transparency), 1, fill, brush)
+                PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(plot.ReferenceCircleMajorTickmarkFormat.Transparency), 1, fill, brush)
                 gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
 
                 bounds = New System.Drawing.RectangleF(left, top, diameter, diameter)
@@ -2667,7 +2667,7 @@ Namespace Reporting
                     ComputeTickPoints(plot, angle, radius, centerX, centerY, innerOffset, innerX, innerY)
                     ComputeTickPoints(plot, angle, radius, centerX, centerY, outerOffset, outerX, outerY)
 
-                    PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.TransparencyToAlpha(plot.ReferenceCircleMinorTickmarkFormat.Transparency), 1, fill, brush)
+                    PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(plot.ReferenceCircleMinorTickmarkFormat.Transparency), 1, fill, brush)
                     gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
 
                     bounds = New System.Drawing.RectangleF(left, top, diameter, diameter)
@@ -2833,14 +2833,14 @@ Namespace Reporting
 
                 ComputeRadialLinePoints(plot, labelAngle, radius, startX, startY, endX, endY)
 
-                PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.TransparencyToAlpha(plot.MagnitudeLine.Group(0).Transparency), 1, fill, brush)
+                PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(plot.MagnitudeLine.Group(0).Transparency), 1, fill, brush)
                 gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
 
                 bounds = New System.Drawing.RectangleF(left, top, diameter, diameter)
                 pen = New System.Drawing.Pen(brush, lineWidth)
-                PlotWriter2.cf34e0ef2a26ead3ec2a22125dd26da3b(plot.MagnitudeLine.Group(0).Style.Pattern.PatternChoice, pen)
-                PlotWriter2.c4e13d6decdcfbc2f39f42c0bdf866dbf(0, plot.MagnitudeLine.Group(0).Style.BeginArrow, pen)
-                PlotWriter2.c4e13d6decdcfbc2f39f42c0bdf866dbf(1, plot.MagnitudeLine.Group(0).Style.EndArrow, pen)
+                PlotWriter2.SetDashPattern(plot.MagnitudeLine.Group(0).Style.Pattern.PatternChoice, pen)
+                PlotWriter2.SetLineCap(0, plot.MagnitudeLine.Group(0).Style.BeginArrow, pen)
+                PlotWriter2.SetLineCap(1, plot.MagnitudeLine.Group(0).Style.EndArrow, pen)
                 gr.DrawLine(pen, startX, startY, endX, endY)
                 brush.Dispose()
                 pen.Dispose()
@@ -3297,15 +3297,15 @@ Namespace Reporting
             fill.Bounds.Width = diameter + lineWidth
             fill.Bounds.X = left - (lineWidth / 2.0)
             fill.Bounds.Y = top - (lineWidth / 2.0)
-            PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.TransparencyToAlpha(line.Transparency), 1, fill, brush)
+            PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(line.Transparency), 1, fill, brush)
             gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
             bounds = New System.Drawing.RectangleF(left, top, diameter, diameter)
 
             pen = New System.Drawing.Pen(brush, lineWidth)
-            PlotWriter2.cf34e0ef2a26ead3ec2a22125dd26da3b(line.Style.Pattern.PatternChoice, pen)
+            PlotWriter2.SetDashPattern(line.Style.Pattern.PatternChoice, pen)
 
-            PlotWriter2.c4e13d6decdcfbc2f39f42c0bdf866dbf(0, line.Style.BeginArrow, pen)
-            PlotWriter2.c4e13d6decdcfbc2f39f42c0bdf866dbf(1, line.Style.EndArrow, pen)
+            PlotWriter2.SetLineCap(0, line.Style.BeginArrow, pen)
+            PlotWriter2.SetLineCap(1, line.Style.EndArrow, pen)
             gr.DrawLine(pen, startX, startY, endX, endY)
             brush.Dispose()
             pen.Dispose()
