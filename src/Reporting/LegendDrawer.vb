@@ -37,7 +37,7 @@ Module LegendDrawer
         InitLegend(numGroups, False, legend)
     End Sub
 
-    Sub c5ec078903dcc18896c9dc8c9eb47e111(ByVal numGroups As Integer, ByRef legend As ScatterPlots.LegendType)
+    Sub StartLegend(ByVal numGroups As Integer, ByRef legend As ScatterPlots.LegendType)
         InitLegend(numGroups, False, legend)
     End Sub
 
@@ -61,7 +61,7 @@ Module LegendDrawer
         SetupLegend(pass, legend, g)
     End Sub
 
-    Sub c5ae6154d98cd51e1b1b330e4479b1c17(ByVal pass As Integer, ByRef legend As ScatterPlots.LegendType, ByRef g As Graphics)
+    Sub MeasureLegendTitle(ByVal pass As Integer, ByRef legend As ScatterPlots.LegendType, ByRef g As Graphics)
         SetupLegend(pass, legend, g)
     End Sub
 
@@ -156,7 +156,7 @@ Module LegendDrawer
         AdjustForLegend(dataWidth, dataHeight, legend)
     End Sub
 
-    Sub cfccf5fe6f897ac0323c2047997110856(ByVal dataWidth As Integer, ByVal dataHeight As Integer, ByRef legend As ScatterPlots.LegendType)
+    Sub LayOutLegend(ByVal dataWidth As Integer, ByVal dataHeight As Integer, ByRef legend As ScatterPlots.LegendType)
         AdjustForLegend(dataWidth, dataHeight, legend)
     End Sub
 
@@ -257,7 +257,7 @@ Module LegendDrawer
     End Sub
 
     ''' <summary>One pass over the group entries of a rose plot legend: group names beside their symbols.</summary>
-    Sub c46b56d8d4936a2c8c608fc54b7625930(ByVal pass As Integer, ByRef plot As ScatterPlots.RosePlotType, ByRef g As Graphics)
+    Sub BuildRoseLegendEntries(ByVal pass As Integer, ByRef plot As ScatterPlots.RosePlotType, ByRef g As Graphics)
         Dim names(plot.PD.NumGroups) As String
         For group As Integer = 1 To plot.PD.NumGroups
             If plot.Symbols.Group IsNot Nothing AndAlso group < plot.Symbols.Group.Length Then names(group) = plot.Symbols.Group(group).Text
@@ -279,7 +279,7 @@ Module LegendDrawer
         DrawGroupLegend(chart.Legend, chart.SliceText, Nothing, chart.SliceFill, g)
     End Sub
 
-    Sub c3648ff010d925971c3f92b56912ee427(ByRef plot As ScatterPlots.RosePlotType, ByRef g As Graphics)
+    Sub DrawRoseLegend(ByRef plot As ScatterPlots.RosePlotType, ByRef g As Graphics)
         Dim names(plot.PD.NumGroups) As String
         For group As Integer = 1 To plot.PD.NumGroups
             If plot.Symbols.Group IsNot Nothing AndAlso group < plot.Symbols.Group.Length Then names(group) = plot.Symbols.Group(group).Text

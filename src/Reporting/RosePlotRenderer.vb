@@ -282,11 +282,11 @@ Namespace Reporting
                     '********************************************************************
                     'set up legend info
 
-                    LegendDrawer.c5ec078903dcc18896c9dc8c9eb47e111(plot.PD.NumGroups, plot.Legend)
+                    LegendDrawer.StartLegend(plot.PD.NumGroups, plot.Legend)
 
-                    LegendDrawer.c5ae6154d98cd51e1b1b330e4479b1c17(1, plot.Legend, gr)
+                    LegendDrawer.MeasureLegendTitle(1, plot.Legend, gr)
 
-                    LegendDrawer.c46b56d8d4936a2c8c608fc54b7625930(1, plot, gr)
+                    LegendDrawer.BuildRoseLegendEntries(1, plot, gr)
 
                     ' ReDim without Preserve discards the existing entries. The array is sized
                     ' from NumEntries as it stands after the first pass above, plus 10 slots. The
@@ -294,9 +294,9 @@ Namespace Reporting
                     ' order.
                     ReDim plot.Legend.Entry(plot.Legend.NumEntries + 10)
 
-                    LegendDrawer.c46b56d8d4936a2c8c608fc54b7625930(2, plot, gr)
+                    LegendDrawer.BuildRoseLegendEntries(2, plot, gr)
 
-                    LegendDrawer.cfccf5fe6f897ac0323c2047997110856(plot.PD.DataWidth, plot.PD.DataHeight, plot.Legend)
+                    LegendDrawer.LayOutLegend(plot.PD.DataWidth, plot.PD.DataHeight, plot.Legend)
 
                     If worker.CancellationPending Then
                         Exit Sub
@@ -389,7 +389,7 @@ Namespace Reporting
                                 'draw legend here
                                 If plot.Legend.ShowLegend = 0 Then Continue For
 
-                                LegendDrawer.c3648ff010d925971c3f92b56912ee427(plot, gr)
+                                LegendDrawer.DrawRoseLegend(plot, gr)
 
                             Case 2
                                 '***********************************************************************
