@@ -31,7 +31,7 @@ Module AxisDrawer
         InitializeAxis(slot, axis)
     End Sub
 
-    Sub cad850ce2810fcd52a344404918aa6b6e(ByVal slot As Integer, ByRef axis As ScatterPlots.AxisParmsType)
+    Sub PrepareAxis(ByVal slot As Integer, ByRef axis As ScatterPlots.AxisParmsType)
         InitializeAxis(slot, axis)
     End Sub
 
@@ -56,7 +56,7 @@ Module AxisDrawer
         Next
     End Sub
 
-    Sub c92662a0f2a696c69f12d1cf14ae7df81(ByRef axis As ScatterPlots.AxisParmsType, ByRef widest As String, ByRef g As Graphics)
+    Sub MeasureAxisLabels(ByRef axis As ScatterPlots.AxisParmsType, ByRef widest As String, ByRef g As Graphics)
         MeasureAxis(axis, widest, g)
     End Sub
 
@@ -70,7 +70,7 @@ Module AxisDrawer
     End Sub
 
     ''' <summary>The page layout of a rose plot before its layout: data area size and margins.</summary>
-    Sub c10d99aac9d145e30cfc59d51cf273802(ByRef plot As ScatterPlots.RosePlotType)
+    Sub InitializeRosePlot(ByRef plot As ScatterPlots.RosePlotType)
         PlotMath.EnsureLayout(plot.Meta)
         If plot.PD.Margin Is Nothing OrElse plot.PD.Margin.Length < 4 OrElse plot.PD.DataWidth <= 0 Then plot.PD.Margin = {12, 30, 12, 12}
         If plot.PD.DataWidth <= 0 Then plot.PD.DataWidth = 500

@@ -103,10 +103,10 @@ Namespace Reporting
                     'initialize the axes first
                     AxisUtil.PairAxes(plot.Axis(2), plot.Axis(0))
                     AxisUtil.PairAxes(plot.Axis(3), plot.Axis(1))
-                    AxisDrawer.cad850ce2810fcd52a344404918aa6b6e(2, plot.Axis(2))
-                    AxisDrawer.cad850ce2810fcd52a344404918aa6b6e(3, plot.Axis(3))
-                    AxisDrawer.cad850ce2810fcd52a344404918aa6b6e(0, plot.Axis(0))
-                    AxisDrawer.cad850ce2810fcd52a344404918aa6b6e(1, plot.Axis(1))
+                    AxisDrawer.PrepareAxis(2, plot.Axis(2))
+                    AxisDrawer.PrepareAxis(3, plot.Axis(3))
+                    AxisDrawer.PrepareAxis(0, plot.Axis(0))
+                    AxisDrawer.PrepareAxis(1, plot.Axis(1))
 
                     plot.PD.NumGroups = plotIn.SPL.NumGroups
 
@@ -213,7 +213,7 @@ Namespace Reporting
                     '********************************************************************
                     'set up plot and scaling parms
 
-                    AxisDrawer.c10d99aac9d145e30cfc59d51cf273802(plot)
+                    AxisDrawer.InitializeRosePlot(plot)
 
                     ' PD.N is the number of valid points kept, not NumRows. The draw subs loop
                     ' over 1..PD.N.
@@ -272,11 +272,11 @@ Namespace Reporting
 
                     axisText = ""
 
-                    AxisDrawer.c92662a0f2a696c69f12d1cf14ae7df81(plot.Axis(0), axisText, gr)
-                    AxisDrawer.c92662a0f2a696c69f12d1cf14ae7df81(plot.Axis(1), axisText, gr)
+                    AxisDrawer.MeasureAxisLabels(plot.Axis(0), axisText, gr)
+                    AxisDrawer.MeasureAxisLabels(plot.Axis(1), axisText, gr)
 
-                    AxisDrawer.c92662a0f2a696c69f12d1cf14ae7df81(plot.Axis(3), axisText, gr)
-                    AxisDrawer.c92662a0f2a696c69f12d1cf14ae7df81(plot.Axis(2), axisText, gr)
+                    AxisDrawer.MeasureAxisLabels(plot.Axis(3), axisText, gr)
+                    AxisDrawer.MeasureAxisLabels(plot.Axis(2), axisText, gr)
 
                     AxisUtil.AddExtraLines(plot.NumExtraLines, plot.ExtraLines, plot.ExtraLineAddEnds, plot.GridLine1(0), plot.GridLine2(0), plot.GridLine1(1), plot.GridLine2(1))
                     '********************************************************************
