@@ -2132,7 +2132,7 @@ Namespace Reporting
 
                 gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
 
-                cf6967735e368699cbe7eddb67a8d018b(startAngle, sweepAngle, radius, baseRadius, centerX, centerY, fillPoints)
+                ComputeBinOutline(startAngle, sweepAngle, radius, baseRadius, centerX, centerY, fillPoints)
 
                 gr.FillPolygon(brush, fillPoints)
                 brush.Dispose()
@@ -2171,7 +2171,7 @@ Namespace Reporting
                 pen = New System.Drawing.Pen(brush, border.Style.Width)
                 PlotWriter2.SetDashPattern(border.Style.Pattern.PatternChoice, pen)
                 Using pen
-                    cf6967735e368699cbe7eddb67a8d018b(startAngle, sweepAngle, radius, baseRadius, centerX, centerY, borderPoints)
+                    ComputeBinOutline(startAngle, sweepAngle, radius, baseRadius, centerX, centerY, borderPoints)
                     gr.DrawPolygon(pen, borderPoints)
                 End Using
             End If
@@ -2185,7 +2185,7 @@ Namespace Reporting
         ''' sweepAngle, then the inner arc at baseRadius back (a base of 0 closes on the centre), in
         ''' steps of at most one degree.
         ''' </summary>
-        Public Sub cf6967735e368699cbe7eddb67a8d018b(ByVal startAngle As Single, ByVal sweepAngle As Single, ByVal radius As Single, ByVal baseRadius As Single, ByVal centerX As Single, ByVal centerY As Single, ByRef points() As System.Drawing.PointF)
+        Public Sub ComputeBinOutline(ByVal startAngle As Single, ByVal sweepAngle As Single, ByVal radius As Single, ByVal baseRadius As Single, ByVal centerX As Single, ByVal centerY As Single, ByRef points() As System.Drawing.PointF)
             Dim steps As Integer = Math.Max(1, CInt(Math.Ceiling(Math.Abs(sweepAngle))))
             Dim angle, x, y As Single
             ReDim points(2 * steps + 1)
