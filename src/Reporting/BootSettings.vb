@@ -479,17 +479,17 @@ Partial Module BootSettings
     ''' and derivatives used to find it.
     ''' </summary>
     Public Structure QuadraticTerms
-        Public c37fbc84f0c0e7be085d50cf2a24744c1 As Double
-        Public c383f136e2f8a27b35ca7e7c4b816e3cd As Double
-        Public c4b22ca4de73fc43202697d58f41e8476 As Double
-        Public c50112b5a4d9b62b110959c8843f34251 As Double
-        Public c80a61b8c03cb54574f469b3e7b3729de As Double
-        Public c98238cfd21475291843e93d4bed4efd7 As Double
-        Public cb59d2ecc6cb7b1180eb6cf2caa41abff As Double
-        Public cd2506fddb21e85c04deb4c5298708c78 As Double
-        Public cd564e9bcf64e68d8e51556fdf5aec5da As Double
-        Public cec9af88e3c0f8e1f50a9d3dc0f949414 As Double
-        Public ced97c8bcc7d571505c9cb6ce37c539d5 As Double
+        Public LinearCoef As Double
+        Public ExpectedA As Double
+        Public ExpectedB As Double
+        Public ExpectedD As Double
+        Public ExpectedC As Double
+        Public ColumnMargin1 As Double
+        Public RowMargin1 As Double
+        Public TrialRatio As Double
+        Public RowMargin2 As Double
+        Public SqrtDiscriminant As Double
+        Public ColumnMargin2 As Double
         Public CellA As Double
         Public CellB As Double
         Public CellC As Double

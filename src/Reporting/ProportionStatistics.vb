@@ -9,7 +9,7 @@ Namespace Reporting
 
         ''' <summary>
         ''' Fills five fields of terms from the minus-sign root of a quadratic. The root line
-        ''' divides by 2 * (cd2506fddb21e85c04deb4c5298708c78 - 1). A value of exactly 1 in that
+        ''' divides by 2 * (TrialRatio - 1). A value of exactly 1 in that
         ''' field therefore returns early and leaves the derived fields unchanged.
         ''' </summary>
         Public Sub SolveQuadraticTerms(ByRef terms As BootSettings.QuadraticTerms)
@@ -17,16 +17,16 @@ Namespace Reporting
             ProgressReporter.DoEvents2()
 
             'Nothing to compute when the ratio equals one.
-            If terms.cd2506fddb21e85c04deb4c5298708c78 = 1.0 Then Exit Sub
+            If terms.TrialRatio = 1.0 Then Exit Sub
 
-            terms.c37fbc84f0c0e7be085d50cf2a24744c1 = terms.cd2506fddb21e85c04deb4c5298708c78 * (terms.cb59d2ecc6cb7b1180eb6cf2caa41abff + terms.c98238cfd21475291843e93d4bed4efd7) + (terms.cd564e9bcf64e68d8e51556fdf5aec5da - terms.c98238cfd21475291843e93d4bed4efd7)
+            terms.LinearCoef = terms.TrialRatio * (terms.RowMargin1 + terms.ColumnMargin1) + (terms.RowMargin2 - terms.ColumnMargin1)
             ' A negative discriminant makes Sqrt return NaN, which then passes into every field
             ' derived below.
-            terms.cec9af88e3c0f8e1f50a9d3dc0f949414 = Sqrt(terms.c37fbc84f0c0e7be085d50cf2a24744c1 * terms.c37fbc84f0c0e7be085d50cf2a24744c1 - 4 * terms.cb59d2ecc6cb7b1180eb6cf2caa41abff * terms.c98238cfd21475291843e93d4bed4efd7 * terms.cd2506fddb21e85c04deb4c5298708c78 * (terms.cd2506fddb21e85c04deb4c5298708c78 - 1))
-            terms.c383f136e2f8a27b35ca7e7c4b816e3cd = (terms.c37fbc84f0c0e7be085d50cf2a24744c1 - terms.cec9af88e3c0f8e1f50a9d3dc0f949414) / (terms.cd2506fddb21e85c04deb4c5298708c78 + terms.cd2506fddb21e85c04deb4c5298708c78 - 2)
-            terms.c4b22ca4de73fc43202697d58f41e8476 = terms.cb59d2ecc6cb7b1180eb6cf2caa41abff - terms.c383f136e2f8a27b35ca7e7c4b816e3cd
-            terms.c80a61b8c03cb54574f469b3e7b3729de = terms.c98238cfd21475291843e93d4bed4efd7 - terms.c383f136e2f8a27b35ca7e7c4b816e3cd
-            terms.c50112b5a4d9b62b110959c8843f34251 = terms.ced97c8bcc7d571505c9cb6ce37c539d5 - terms.cb59d2ecc6cb7b1180eb6cf2caa41abff + terms.c383f136e2f8a27b35ca7e7c4b816e3cd
+            terms.SqrtDiscriminant = Sqrt(terms.LinearCoef * terms.LinearCoef - 4 * terms.RowMargin1 * terms.ColumnMargin1 * terms.TrialRatio * (terms.TrialRatio - 1))
+            terms.ExpectedA = (terms.LinearCoef - terms.SqrtDiscriminant) / (terms.TrialRatio + terms.TrialRatio - 2)
+            terms.ExpectedB = terms.RowMargin1 - terms.ExpectedA
+            terms.ExpectedC = terms.ColumnMargin1 - terms.ExpectedA
+            terms.ExpectedD = terms.ColumnMargin2 - terms.RowMargin1 + terms.ExpectedA
 
         End Sub
 
