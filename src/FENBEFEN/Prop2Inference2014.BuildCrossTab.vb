@@ -90,15 +90,15 @@ Namespace FENBEFEN
                                 ' Negative entries are taken as positive, and a count above its
                                 ' total is capped. For example, total 50 with count 60 gives count
                                 ' 50 and other 0.
-                                .c46ccc2adfc37dcd2357be0bb28bbed86 = Math.Abs(MathHelper.ToDouble(Records(119).ParagraphValues(0)))
-                                .c0050e7f8ef4a3a4556266d31d0cb6ad7 = Math.Abs(MathHelper.ToDouble(Records(125).ParagraphValues(0)))
-                                .c445958fa8db26e97e3dbcd02c5944c3d = Math.Abs(MathHelper.ToDouble(Records(120).ParagraphValues(0)))
-                                If .c445958fa8db26e97e3dbcd02c5944c3d > .c46ccc2adfc37dcd2357be0bb28bbed86 Then .c445958fa8db26e97e3dbcd02c5944c3d = .c46ccc2adfc37dcd2357be0bb28bbed86
-                                .c2ef998ad1736323ec44d6a51083bf7d2 = Math.Abs(MathHelper.ToDouble(Records(126).ParagraphValues(0)))
-                                If .c2ef998ad1736323ec44d6a51083bf7d2 > .c0050e7f8ef4a3a4556266d31d0cb6ad7 Then .c2ef998ad1736323ec44d6a51083bf7d2 = .c0050e7f8ef4a3a4556266d31d0cb6ad7
-                                .c2993bfbaac794b0e8ed34de88b761fa5 = .c46ccc2adfc37dcd2357be0bb28bbed86 - .c445958fa8db26e97e3dbcd02c5944c3d
-                                .c5d26343922600d3355d48ce8cf5cf2a7 = .c0050e7f8ef4a3a4556266d31d0cb6ad7 - .c2ef998ad1736323ec44d6a51083bf7d2
-                                .GrandTotal = .c46ccc2adfc37dcd2357be0bb28bbed86 + .c0050e7f8ef4a3a4556266d31d0cb6ad7
+                                .N1 = Math.Abs(MathHelper.ToDouble(Records(119).ParagraphValues(0)))
+                                .N2 = Math.Abs(MathHelper.ToDouble(Records(125).ParagraphValues(0)))
+                                .Cell11 = Math.Abs(MathHelper.ToDouble(Records(120).ParagraphValues(0)))
+                                If .Cell11 > .N1 Then .Cell11 = .N1
+                                .Cell21 = Math.Abs(MathHelper.ToDouble(Records(126).ParagraphValues(0)))
+                                If .Cell21 > .N2 Then .Cell21 = .N2
+                                .Cell12 = .N1 - .Cell11
+                                .Cell22 = .N2 - .Cell21
+                                .GrandTotal = .N1 + .N2
                             End With
 
                         Case 1
@@ -112,13 +112,13 @@ Namespace FENBEFEN
                             With Profile.InputRecord
                                 ' Here the totals come from the cells. For example, count 30 and
                                 ' other 20 give Total1 = 50.
-                                .c445958fa8db26e97e3dbcd02c5944c3d = Math.Abs(MathHelper.ToDouble(Records(1).ParagraphValues(0)))
-                                .c2ef998ad1736323ec44d6a51083bf7d2 = Math.Abs(MathHelper.ToDouble(Records(3).ParagraphValues(0)))
-                                .c2993bfbaac794b0e8ed34de88b761fa5 = Math.Abs(MathHelper.ToDouble(Records(2).ParagraphValues(0)))
-                                .c5d26343922600d3355d48ce8cf5cf2a7 = Math.Abs(MathHelper.ToDouble(Records(4).ParagraphValues(0)))
-                                .c46ccc2adfc37dcd2357be0bb28bbed86 = .c445958fa8db26e97e3dbcd02c5944c3d + .c2993bfbaac794b0e8ed34de88b761fa5
-                                .c0050e7f8ef4a3a4556266d31d0cb6ad7 = .c2ef998ad1736323ec44d6a51083bf7d2 + .c5d26343922600d3355d48ce8cf5cf2a7
-                                .GrandTotal = .c46ccc2adfc37dcd2357be0bb28bbed86 + .c0050e7f8ef4a3a4556266d31d0cb6ad7
+                                .Cell11 = Math.Abs(MathHelper.ToDouble(Records(1).ParagraphValues(0)))
+                                .Cell21 = Math.Abs(MathHelper.ToDouble(Records(3).ParagraphValues(0)))
+                                .Cell12 = Math.Abs(MathHelper.ToDouble(Records(2).ParagraphValues(0)))
+                                .Cell22 = Math.Abs(MathHelper.ToDouble(Records(4).ParagraphValues(0)))
+                                .N1 = .Cell11 + .Cell12
+                                .N2 = .Cell21 + .Cell22
+                                .GrandTotal = .N1 + .N2
                             End With
 
                     End Select

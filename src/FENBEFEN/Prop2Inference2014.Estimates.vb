@@ -35,10 +35,10 @@ Partial Public NotInheritable Class Prop2Inference2014
 	Private Sub ComputeEstimates()
 		Dim i As Double
 		
-		Profile.p1hatno = Profile.InputRecord.c445958fa8db26e97e3dbcd02c5944c3d
-		Profile.p1hatex = Profile.InputRecord.c2ef998ad1736323ec44d6a51083bf7d2
-		Profile.p1hatnc = Profile.InputRecord.c2993bfbaac794b0e8ed34de88b761fa5
-		Profile.p1hatcc = Profile.InputRecord.c5d26343922600d3355d48ce8cf5cf2a7
+		Profile.p1hatno = Profile.InputRecord.Cell11
+		Profile.p1hatex = Profile.InputRecord.Cell21
+		Profile.p1hatnc = Profile.InputRecord.Cell12
+		Profile.p1hatcc = Profile.InputRecord.Cell22
 		' With equalv 1 only zero counts become sm1. With 2, sm1 is added to all four counts. Any
 		' other value leaves the counts as read.
 		Select Case Profile.equalv

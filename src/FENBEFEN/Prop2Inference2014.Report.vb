@@ -248,13 +248,13 @@ Partial Public NotInheritable Class Prop2Inference2014
             Reporting.SummaryStatistics.CountCrossTable(_crossTab.Bp(1), _crossTab.Break, _crossTab.ColVar, _crossTab.RowVar, _crossTab.BreakRows, group, counts, rowNames, colNames)
             If _crossTab.Bp(1).NumBreakVars > 0 Then _heModel.Ptt.Line2b = _crossTab.BreakLabels(group)
             With Profile.InputRecord
-                .c445958fa8db26e97e3dbcd02c5944c3d = counts(1, 1)
-                .c2993bfbaac794b0e8ed34de88b761fa5 = counts(1, 2)
-                .c2ef998ad1736323ec44d6a51083bf7d2 = counts(2, 1)
-                .c5d26343922600d3355d48ce8cf5cf2a7 = counts(2, 2)
-                .c46ccc2adfc37dcd2357be0bb28bbed86 = .c445958fa8db26e97e3dbcd02c5944c3d + .c2993bfbaac794b0e8ed34de88b761fa5
-                .c0050e7f8ef4a3a4556266d31d0cb6ad7 = .c2ef998ad1736323ec44d6a51083bf7d2 + .c5d26343922600d3355d48ce8cf5cf2a7
-                .GrandTotal = .c46ccc2adfc37dcd2357be0bb28bbed86 + .c0050e7f8ef4a3a4556266d31d0cb6ad7
+                .Cell11 = counts(1, 1)
+                .Cell12 = counts(1, 2)
+                .Cell21 = counts(2, 1)
+                .Cell22 = counts(2, 2)
+                .N1 = .Cell11 + .Cell12
+                .N2 = .Cell21 + .Cell22
+                .GrandTotal = .N1 + .N2
             End With
             Call BuildReport()
             If _crossTab.ErrorFlag <> 0 Then Exit Sub

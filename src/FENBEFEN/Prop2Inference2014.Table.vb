@@ -18,12 +18,12 @@ Partial Public NotInheritable Class Prop2Inference2014
         Profile.sm1 = Math.Abs(MathHelper.CumulativeProbability(Records(44).ParagraphValues(0)))
 
         With Profile.InputRecord
-            Profile.Count11 = .c445958fa8db26e97e3dbcd02c5944c3d
-            Profile.Count12 = .c2993bfbaac794b0e8ed34de88b761fa5
-            Profile.Count21 = .c2ef998ad1736323ec44d6a51083bf7d2
-            Profile.Count22 = .c5d26343922600d3355d48ce8cf5cf2a7
-            Profile.RowTotal1 = .c46ccc2adfc37dcd2357be0bb28bbed86
-            Profile.RowTotal2 = .c0050e7f8ef4a3a4556266d31d0cb6ad7
+            Profile.Count11 = .Cell11
+            Profile.Count12 = .Cell12
+            Profile.Count21 = .Cell21
+            Profile.Count22 = .Cell22
+            Profile.RowTotal1 = .N1
+            Profile.RowTotal2 = .N2
             Profile.GrandTotal = .GrandTotal
         End With
         Profile.ColumnTotal1 = Profile.Count11 + Profile.Count21

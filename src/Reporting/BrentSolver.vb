@@ -12,27 +12,27 @@ Module BrentSolver
     ''' Fills the two group sizes of a score table from its cells (successes and failures of each
     ''' group) and marks the margins as filled.
     ''' </summary>
-    Sub c88bbd8f5f5ea674b8a5a3f1deb0a93fd(ByRef table As SectionVariable.P2TableType)
-        table.c46ccc2adfc37dcd2357be0bb28bbed86 = table.c445958fa8db26e97e3dbcd02c5944c3d + table.c2993bfbaac794b0e8ed34de88b761fa5
-        table.c0050e7f8ef4a3a4556266d31d0cb6ad7 = table.c2ef998ad1736323ec44d6a51083bf7d2 + table.c5d26343922600d3355d48ce8cf5cf2a7
-        table.ca778a422b3c32f4e289ee1d3020f60f4 = 1
+    Sub InitTable(ByRef table As SectionVariable.P2TableType)
+        table.N1 = table.Cell11 + table.Cell12
+        table.N2 = table.Cell21 + table.Cell22
+        table.MarginsSet = 1
     End Sub
 
     ''' <summary>Clears a hypothesis row before its settings are copied in.</summary>
-    Sub c88bbd8f5f5ea674b8a5a3f1deb0a93fd(ByRef row As CategoryModels.HypothesisRowType)
+    Sub InitTable(ByRef row As CategoryModels.HypothesisRowType)
         row = New CategoryModels.HypothesisRowType
     End Sub
 
     Sub CalcTable(ByRef table As SectionVariable.P2TableType)
-        c88bbd8f5f5ea674b8a5a3f1deb0a93fd(table)
+        InitTable(table)
     End Sub
 
     Sub InitT(ByRef table As SectionVariable.P2TableType)
-        c88bbd8f5f5ea674b8a5a3f1deb0a93fd(table)
+        InitTable(table)
     End Sub
 
     ''' <summary>Log of the binomial coefficient (total over count).</summary>
-    Function c96534bd55d989f5cbbed51b83f2f1d56(ByVal total As Double, ByVal count As Double) As Double
+    Function LogBinomial(ByVal total As Double, ByVal count As Double) As Double
         Return SF.BinomialLn(CInt(Int(total)), CInt(Int(count)))
     End Function
 

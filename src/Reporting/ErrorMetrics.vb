@@ -25,10 +25,10 @@ Module ErrorMetrics
         Select Case method Mod 100
             Case 8
                 Dim score As SectionVariable.P2ScoreType = Nothing
-                score.T.c445958fa8db26e97e3dbcd02c5944c3d = n11
-                score.T.c2993bfbaac794b0e8ed34de88b761fa5 = n12
-                score.T.c2ef998ad1736323ec44d6a51083bf7d2 = n21
-                score.T.c5d26343922600d3355d48ce8cf5cf2a7 = n22
+                score.T.Cell11 = n11
+                score.T.Cell12 = n12
+                score.T.Cell21 = n21
+                score.T.Cell22 = n22
                 score.Alpha = 2 * NormalDistribution.NormalCdf(-z)
                 HypothesisCalculator.ComputeConfidenceLimits(0, score)
                 limits.Lower = score.CI.Lower - cc

@@ -43,14 +43,14 @@ Module HypothesisCalculator
     ''' </summary>
     Sub ComputeConfidenceLimits(ByVal kind As Integer, ByRef score As SectionVariable.P2ScoreType)
         Dim t As SectionVariable.P2TableType = score.T
-        BrentSolver.c88bbd8f5f5ea674b8a5a3f1deb0a93fd(t)
+        BrentSolver.InitTable(t)
         score.T = t
-        Dim n1 As Double = t.c46ccc2adfc37dcd2357be0bb28bbed86, n2 As Double = t.c0050e7f8ef4a3a4556266d31d0cb6ad7
+        Dim n1 As Double = t.N1, n2 As Double = t.N2
         If n1 <= 0 OrElse n2 <= 0 Then
             score.CI.Lower = Missing : score.CI.Upper = Missing : score.CI.Value = Missing
             Return
         End If
-        Dim p1 As Double = t.c445958fa8db26e97e3dbcd02c5944c3d / n1, p2 As Double = t.c2ef998ad1736323ec44d6a51083bf7d2 / n2
+        Dim p1 As Double = t.Cell11 / n1, p2 As Double = t.Cell21 / n2
         Dim alpha As Double = If(score.Alpha > 0 AndAlso score.Alpha <= 1, score.Alpha, 0.05)
         Dim z As Double = NormalDistribution.ComputeNormalQuantile(1 - alpha / 2)
         If kind = 0 Then

@@ -422,10 +422,10 @@ StepStage:
             Dim qa As Double, qb As Double, qc As Double
             Dim skew As Double
 
-            count1 = score.T.c445958fa8db26e97e3dbcd02c5944c3d
-            count2 = score.T.c2ef998ad1736323ec44d6a51083bf7d2
-            fail1 = score.T.c2993bfbaac794b0e8ed34de88b761fa5
-            fail2 = score.T.c5d26343922600d3355d48ce8cf5cf2a7
+            count1 = score.T.Cell11
+            count2 = score.T.Cell21
+            fail1 = score.T.Cell12
+            fail2 = score.T.Cell22
             Dim successes As Double = count1 + count2
             Dim total As Double
             Dim n1 As Double = count1 + fail1
@@ -535,10 +535,10 @@ StepStage:
             Dim count1 As Double, count2 As Double, fail1 As Double, fail2 As Double
             Dim qa As Double, qb As Double, qc As Double
 
-            count1 = score.T.c445958fa8db26e97e3dbcd02c5944c3d
-            count2 = score.T.c2ef998ad1736323ec44d6a51083bf7d2
-            fail1 = score.T.c2993bfbaac794b0e8ed34de88b761fa5
-            fail2 = score.T.c5d26343922600d3355d48ce8cf5cf2a7
+            count1 = score.T.Cell11
+            count2 = score.T.Cell21
+            fail1 = score.T.Cell12
+            fail2 = score.T.Cell22
             Dim successes As Double = count1 + count2
             Dim total As Double
             Dim n1 As Double = count1 + fail1
@@ -632,10 +632,10 @@ StepStage:
             'Compute the score statistic for the difference between two proportions.
             Dim dyRoot1 As Double, dyRoot2 As Double
             Dim count1 As Double, count2 As Double, fail1 As Double, fail2 As Double, work As Double
-            count1 = score.T.c445958fa8db26e97e3dbcd02c5944c3d
-            count2 = score.T.c2ef998ad1736323ec44d6a51083bf7d2
-            fail1 = score.T.c2993bfbaac794b0e8ed34de88b761fa5
-            fail2 = score.T.c5d26343922600d3355d48ce8cf5cf2a7
+            count1 = score.T.Cell11
+            count2 = score.T.Cell21
+            fail1 = score.T.Cell12
+            fail2 = score.T.Cell22
             Dim c0 As Double, c1 As Double, c2 As Double, nTotal As Double, threeN As Double
             Dim successes As Double = count1 + count2
             Dim total As Double
@@ -647,7 +647,7 @@ StepStage:
             Dim p2Root As Double
             Dim p2Hat As Double = count2 / n2
 
-            If score.T.ca778a422b3c32f4e289ee1d3020f60f4 = 0 Then BrentSolver.c88bbd8f5f5ea674b8a5a3f1deb0a93fd(score.T)
+            If score.T.MarginsSet = 0 Then BrentSolver.InitTable(score.T)
 
             ' A table of one observation or none leaves DY at 0. The guard also keeps total - 1.0
             ' positive for the factor in case 1.
@@ -763,8 +763,8 @@ StepStage:
             'Sums the probabilities of all outcomes that are at least as extreme as the observed one.
             'Call with testKind equal to 0 for the difference and another value for the ratio.
 
-            score.T.ca778a422b3c32f4e289ee1d3020f60f4 = 0
-            BrentSolver.c88bbd8f5f5ea674b8a5a3f1deb0a93fd(score.T)
+            score.T.MarginsSet = 0
+            BrentSolver.InitTable(score.T)
 
             If testKind = 0 Then
                 cfDifference:
@@ -834,8 +834,8 @@ StepStage:
             Dim col As Object
             ' The loop bounds round with CInt, while ComputeJointLikelihood truncates with Int.
             ' Group sizes must therefore be whole numbers for the two to describe the same table.
-            Dim rowTotal As Integer = CInt(score.T.c46ccc2adfc37dcd2357be0bb28bbed86)
-            Dim colTotal As Integer = CInt(score.T.c0050e7f8ef4a3a4556266d31d0cb6ad7)
+            Dim rowTotal As Integer = CInt(score.T.N1)
+            Dim colTotal As Integer = CInt(score.T.N2)
             score.RSum = 0.0
             Dim outcome As SectionVariable.P2ScoreType
             ' Every table with the same two group sizes is visited, which is (first size + 1) *
@@ -844,12 +844,12 @@ StepStage:
             For row = 0 To rowTotal
                 For col = 0 To colTotal
                     outcome = score
-                    outcome.T.c445958fa8db26e97e3dbcd02c5944c3d = row
-                    outcome.T.c2ef998ad1736323ec44d6a51083bf7d2 = CDbl(col)
-                    outcome.T.c2993bfbaac794b0e8ed34de88b761fa5 = rowTotal - row
-                    outcome.T.c5d26343922600d3355d48ce8cf5cf2a7 = CDbl(colTotal - col)
-                    outcome.T.ca778a422b3c32f4e289ee1d3020f60f4 = 0
-                    BrentSolver.c88bbd8f5f5ea674b8a5a3f1deb0a93fd(outcome.T)
+                    outcome.T.Cell11 = row
+                    outcome.T.Cell21 = CDbl(col)
+                    outcome.T.Cell12 = rowTotal - row
+                    outcome.T.Cell22 = CDbl(colTotal - col)
+                    outcome.T.MarginsSet = 0
+                    BrentSolver.InitTable(outcome.T)
                     If testKind = 0 Then
                         ComputeDifferenceScore(outcome)
                     Else
@@ -874,12 +874,12 @@ StepStage:
             'Compute the probability of the table for the proportions Pi1 and Pi2.
             Dim logTotal As Double, logProb1 As Double, logProb2 As Double
 
-            Dim sampleSize As Double = Int(score.T.c46ccc2adfc37dcd2357be0bb28bbed86)
-            Dim successes As Double = Int(score.T.c445958fa8db26e97e3dbcd02c5944c3d)
+            Dim sampleSize As Double = Int(score.T.N1)
+            Dim successes As Double = Int(score.T.Cell11)
             logProb1 = ComputeBoundedTerm(sampleSize, score.Pi1, score.LPi1, score.LQi1, successes)
 
-            sampleSize = Int(score.T.c0050e7f8ef4a3a4556266d31d0cb6ad7)
-            successes = Int(score.T.c2ef998ad1736323ec44d6a51083bf7d2)
+            sampleSize = Int(score.T.N2)
+            successes = Int(score.T.Cell21)
             logProb2 = ComputeBoundedTerm(sampleSize, score.Pi2, score.LPi2, score.LQi2, successes)
             logTotal = logProb1 + logProb2
 
@@ -952,10 +952,10 @@ StepStage:
 
                 Case 3, 103, 203
                     'Score test for the difference.
-                    scoreData.T.c445958fa8db26e97e3dbcd02c5944c3d = success1
-                    scoreData.T.c2993bfbaac794b0e8ed34de88b761fa5 = fail1
-                    scoreData.T.c2ef998ad1736323ec44d6a51083bf7d2 = success2
-                    scoreData.T.c5d26343922600d3355d48ce8cf5cf2a7 = fail2
+                    scoreData.T.Cell11 = success1
+                    scoreData.T.Cell12 = fail1
+                    scoreData.T.Cell21 = success2
+                    scoreData.T.Cell22 = fail2
                     scoreData.Delta = hypValue
                     Select Case testType
                         Case 3
@@ -1058,10 +1058,10 @@ StepStage:
 
                 Case 19, 119, 219
                     'Score test for the ratio.
-                    scoreData.T.c445958fa8db26e97e3dbcd02c5944c3d = success1
-                    scoreData.T.c2993bfbaac794b0e8ed34de88b761fa5 = fail1
-                    scoreData.T.c2ef998ad1736323ec44d6a51083bf7d2 = success2
-                    scoreData.T.c5d26343922600d3355d48ce8cf5cf2a7 = fail2
+                    scoreData.T.Cell11 = success1
+                    scoreData.T.Cell12 = fail1
+                    scoreData.T.Cell21 = success2
+                    scoreData.T.Cell22 = fail2
                     scoreData.Ratio = hypValue
                     Select Case testType
                         Case 19
@@ -1077,10 +1077,10 @@ StepStage:
 
                 Case 20, 120
                     'Score test for the odds ratio.
-                    scoreData.T.c445958fa8db26e97e3dbcd02c5944c3d = success1
-                    scoreData.T.c2993bfbaac794b0e8ed34de88b761fa5 = fail1
-                    scoreData.T.c2ef998ad1736323ec44d6a51083bf7d2 = success2
-                    scoreData.T.c5d26343922600d3355d48ce8cf5cf2a7 = fail2
+                    scoreData.T.Cell11 = success1
+                    scoreData.T.Cell12 = fail1
+                    scoreData.T.Cell21 = success2
+                    scoreData.T.Cell22 = fail2
                     scoreData.OddsRatio = hypValue
                     Select Case testType
                         Case 20
@@ -1120,7 +1120,7 @@ StepStage:
                 End If
             Else
                 Dim logComb As Double, logPower As Double
-                logComb = BrentSolver.c96534bd55d989f5cbbed51b83f2f1d56(total, count)
+                logComb = BrentSolver.LogBinomial(total, count)
                 ' For 2 of 4 at prob 0.5, logPower is 4 * Log(0.5) = -2.773. logP and logQ are not
                 ' recomputed here, so they must match prob.
                 logPower = count * logP + (total - count) * logQ
@@ -1193,7 +1193,7 @@ StepStage:
         Public Sub FillPanelResults(ByRef opts As CategoryModels.ReportOptions, ByVal panel As FENBEFEN.PanelFrm)
             'Compute every requested hypothesis test and fill its row of the report.
 
-            BrentSolver.c88bbd8f5f5ea674b8a5a3f1deb0a93fd(opts.ce2301b5be575944915bca95b9e27d0fe)
+            BrentSolver.InitTable(opts.ce2301b5be575944915bca95b9e27d0fe)
 
             ' These nine values are assigned after the BrentSolver call. Anything that call left
             ' in these fields is therefore replaced by the opts values.

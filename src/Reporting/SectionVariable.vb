@@ -630,13 +630,13 @@ Partial Friend NotInheritable Class SectionVariable
     ''' (ReportOptions.InputRecord) and hand it to the search whole.
     ''' </summary>
     <Serializable()> Public Structure P2TableType
-        Dim c0050e7f8ef4a3a4556266d31d0cb6ad7 As Double
-        Dim c2993bfbaac794b0e8ed34de88b761fa5 As Double
-        Dim c2ef998ad1736323ec44d6a51083bf7d2 As Double
-        Dim c445958fa8db26e97e3dbcd02c5944c3d As Double
-        Dim c46ccc2adfc37dcd2357be0bb28bbed86 As Double
-        Dim c5d26343922600d3355d48ce8cf5cf2a7 As Double
-        Dim ca778a422b3c32f4e289ee1d3020f60f4 As Integer
+        Dim N2 As Double
+        Dim Cell12 As Double
+        Dim Cell21 As Double
+        Dim Cell11 As Double
+        Dim N1 As Double
+        Dim Cell22 As Double
+        Dim MarginsSet As Integer
         Dim Alpha As Double
         Dim Mean As Double
         Dim StdError As Double
