@@ -42,7 +42,7 @@ Module FileHelper
         Return Not String.IsNullOrEmpty(fileName) AndAlso File.Exists(fileName)
     End Function
 
-    Public Function c8c2fdd92637b180d1cc492db69196b43(ByVal fileName As String) As Boolean
+    Public Function FileIsPresent(ByVal fileName As String) As Boolean
         Return FileExists(fileName)
     End Function
 
@@ -61,7 +61,7 @@ Module FileHelper
         End Try
     End Sub
 
-    Public Sub c07fc2e1670ef3af8f4b40c31c2fe1442(ByVal fileName As String)
+    Public Sub RemoveFile(ByVal fileName As String)
         DeleteFile(fileName)
     End Sub
 

@@ -234,11 +234,11 @@ Module MathHelper
         Return Min(first, second)
     End Function
 
-    Function c6d4401c26cd900ac230bfabe3bfb00f9(ByVal first As Double, ByVal second As Double) As Double
+    Function LowerOf(ByVal first As Double, ByVal second As Double) As Double
         Return Min(first, second)
     End Function
 
-    Function c892e122f9952289c57b9f68b0111b745(ByVal first As Double, ByVal second As Double) As Double
+    Function LesserOf(ByVal first As Double, ByVal second As Double) As Double
         Return Min(first, second)
     End Function
 
@@ -481,7 +481,7 @@ Module MathHelper
         Return Math.Acos(value)
     End Function
 
-    Function c8a52ea2a468d3b8bdc114a718c6411b4(ByVal value As Double) As Double
+    Function ArcCosine(ByVal value As Double) As Double
         Return Math.Acos(value)
     End Function
 
@@ -490,7 +490,7 @@ Module MathHelper
         Return Math.Atan2(y, x)
     End Function
 
-    Function c97f5df9924da1741bd00260a24960f6d(ByVal y As Double, ByVal x As Double) As Double
+    Function ArcTangent2(ByVal y As Double, ByVal x As Double) As Double
         Return Math.Atan2(y, x)
     End Function
 

@@ -236,7 +236,7 @@ Module NormalDistribution
         Return FInverse(p, df1, df2)
     End Function
 
-    Function c2aa96b9900e3f04acb16b1854fc8872b(ByVal p As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
+    Function FPercentPoint(ByVal p As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
         Return FInverse(p, df1, df2)
     End Function
 

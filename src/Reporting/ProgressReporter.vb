@@ -486,7 +486,7 @@ Module ProgressReporter
     ''' <summary>
     ''' As ComputeDescriptives, with the total weight in place of the running totals.
     ''' </summary>
-    Public Sub c7fff3a7a48ff649b751e9c3f159cb357(ByVal count As Integer, ByVal values() As Double, ByVal weights() As Double, ByRef n As Integer,
+    Public Sub TabulateWithTotal(ByVal count As Integer, ByVal values() As Double, ByVal weights() As Double, ByRef n As Integer,
                                                  ByRef distinct() As Double, ByRef freqs() As Double, ByRef total As Double)
         Dim cumulative() As Double = Nothing
         Tabulate(count, values, weights, n, distinct, freqs, cumulative)

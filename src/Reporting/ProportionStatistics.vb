@@ -120,8 +120,8 @@ Namespace Reporting
                     If count > 0 And failures > 0 Then
                         '  Compute statistics for exact confidence limits (Beta function).
                         prob = 1.0 - alpha / 2
-                        fLower = NormalDistribution.c2aa96b9900e3f04acb16b1854fc8872b(prob, failures + failures + 2, count + count)
-                        fUpper = NormalDistribution.c2aa96b9900e3f04acb16b1854fc8872b(prob, count + count + 2, failures + failures)
+                        fLower = NormalDistribution.FPercentPoint(prob, failures + failures + 2, count + count)
+                        fUpper = NormalDistribution.FPercentPoint(prob, count + count + 2, failures + failures)
 
                         '  Set results.
                         limits.Value = count / total
@@ -247,7 +247,7 @@ Namespace Reporting
             'uPt = the last point evaluated
             'stepE = the distance moved on the second to last step
             midPoint = (lowLimit + highLimit) / 2
-            lowerEnd = MathHelper.c6d4401c26cd900ac230bfabe3bfb00f9(lowLimit, highLimit)
+            lowerEnd = MathHelper.LowerOf(lowLimit, highLimit)
             upperEnd = MathHelper.ComputeLength(lowLimit, highLimit)
             vPt = midPoint
             wPt = vPt
@@ -377,7 +377,7 @@ StepStage:
             'This gives the starting point of the Brent method.
 
             Dim range As Double, k As Integer, stepSize As Double, points As Integer, xTry As Double, upper As Double
-            Dim lower As Double = MathHelper.c6d4401c26cd900ac230bfabe3bfb00f9(lowLimit, highLimit)
+            Dim lower As Double = MathHelper.LowerOf(lowLimit, highLimit)
             upper = MathHelper.ComputeLength(lowLimit, highLimit)
             range = upper - lower
             ' Wider brackets get more points. Range 0.8 gives 10 points 0.0889 apart, and range
@@ -679,10 +679,10 @@ StepStage:
                 ' branches then apply the same angle formula.
                 If vTerm <> 0.0 Then
                     cosArg = uTerm / vTerm / vTerm / vTerm
-                    angle = (1.0 / 3.0) * (3.14159265358979 + MathHelper.c8a52ea2a468d3b8bdc114a718c6411b4(cosArg))
+                    angle = (1.0 / 3.0) * (3.14159265358979 + MathHelper.ArcCosine(cosArg))
                 Else
                     cosArg = 0.0
-                    angle = (1.0 / 3.0) * (3.14159265358979 + MathHelper.c8a52ea2a468d3b8bdc114a718c6411b4(cosArg))
+                    angle = (1.0 / 3.0) * (3.14159265358979 + MathHelper.ArcCosine(cosArg))
                 End If
 
                 '  Compute the new value.
@@ -977,7 +977,7 @@ StepStage:
                     coef(1) = success1 + success2
                     mode = 1
                     tolerance = 0.0000000001
-                    RationalFitFunctions.c79368007999b5033cc70e36040dd53b4(mode, degree, tolerance, coef, realRoots, imagRoots, errorFlag)
+                    RationalFitFunctions.PolynomialRoots(mode, degree, tolerance, coef, realRoots, imagRoots, errorFlag)
                     bestIndex = 0
                     ' Every accepted root lies in [0, 1] on both coordinates, so its distance is
                     ' at most 2. The first acceptable root therefore always beats the starting
@@ -1021,7 +1021,7 @@ StepStage:
                     coef(1) = success1 + success2
                     mode = 1
                     tolerance = 0.0000000001
-                    RationalFitFunctions.c79368007999b5033cc70e36040dd53b4(mode, degree, tolerance, coef, realRoots, imagRoots, errorFlag)
+                    RationalFitFunctions.PolynomialRoots(mode, degree, tolerance, coef, realRoots, imagRoots, errorFlag)
                     bestIndex = 0
                     bestDist = 100.0
                     For k = 1 To degree

@@ -14,7 +14,7 @@ Module RationalFitFunctions
     ''' into realParts(1..degree) and imaginaryParts(1..degree); status 0, or 1 when the leading
     ''' coefficient is 0. mode and tolerance are not used.
     ''' </summary>
-    Sub c79368007999b5033cc70e36040dd53b4(ByVal mode As Integer, ByVal degree As Integer, ByVal tolerance As Double, ByVal coefficients() As Double, ByRef realParts() As Double, ByRef imaginaryParts() As Double, ByRef status As Integer)
+    Sub PolynomialRoots(ByVal mode As Integer, ByVal degree As Integer, ByVal tolerance As Double, ByVal coefficients() As Double, ByRef realParts() As Double, ByRef imaginaryParts() As Double, ByRef status As Integer)
         ReDim realParts(degree)
         ReDim imaginaryParts(degree)
         status = 0

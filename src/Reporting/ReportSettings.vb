@@ -897,7 +897,7 @@ Module ReportSettings
     Public TextQuality As Integer = Drawing.Text.TextRenderingHint.AntiAlias
     Public OutputTextRenderingHint As Drawing.Text.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAlias
 
-    Public Property c39e33c964c7f1275d301700125c0b809 As Integer
+    Public Property TextRenderingQuality As Integer
         Get
             Return TextQuality
         End Get
@@ -983,7 +983,7 @@ Module ReportSettings
         End Get
     End Property
 
-    Public ReadOnly Property cc53caf646c9bb3b6f555269dc7d8cf3c As Integer
+    Public ReadOnly Property LegendGroupLimit As Integer
         Get
             Return MaxLegendRows
         End Get
@@ -994,7 +994,7 @@ Module ReportSettings
     Public ReadOnly TempSymSize As Double = 5
     ''' <summary>The radius of a pie slice of standard size; its labels take 9 points there.</summary>
     Public ReadOnly SliceRadiusFactor As Single = 30
-    Public ReadOnly c7b54bb0f409470abe26def15cdc43177 As Double = 30
+    Public ReadOnly PieSizeFactor As Double = 30
     Public PlotMethod As DrawOrderMode = DrawOrderMode.Symbols
     Public LegendMode As Integer
     Public AllowDoEvents As Boolean = True

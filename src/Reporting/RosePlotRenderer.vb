@@ -85,7 +85,7 @@ Namespace Reporting
 
             plot.PD.SetDefaults()
 
-            If FileHelper.c8c2fdd92637b180d1cc492db69196b43(plotIn.SPL.MetaFileName) Then FileHelper.c07fc2e1670ef3af8f4b40c31c2fe1442(plotIn.SPL.MetaFileName)
+            If FileHelper.FileIsPresent(plotIn.SPL.MetaFileName) Then FileHelper.RemoveFile(plotIn.SPL.MetaFileName)
             plot.MFName = plotIn.SPL.MetaFileName
 
             ' All drawing goes through gr into this metafile. A Nothing result ends the sub with
@@ -98,7 +98,7 @@ Namespace Reporting
 
                 Using gr As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(mf)
                     gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
-                    gr.TextRenderingHint = CType(ReportSettings.c39e33c964c7f1275d301700125c0b809, System.Drawing.Text.TextRenderingHint)
+                    gr.TextRenderingHint = CType(ReportSettings.TextRenderingQuality, System.Drawing.Text.TextRenderingHint)
 
                     'initialize the axes first
                     AxisUtil.PairAxes(plot.Axis(2), plot.Axis(0))
@@ -115,12 +115,12 @@ Namespace Reporting
 
                     ' Only groups 1..lastGroup get symbol text. The extra string goes on the group
                     ' at the settings index, and only when the plot has more groups than that.
-                    lastGroup = MathHelper.c892e122f9952289c57b9f68b0111b745(ReportSettings.cc53caf646c9bb3b6f555269dc7d8cf3c, plot.PD.NumGroups)
+                    lastGroup = MathHelper.LesserOf(ReportSettings.LegendGroupLimit, plot.PD.NumGroups)
                     For group = 1 To lastGroup
                         plot.Symbols.Group(group).Text = plotIn.SPL.GroupName(group)
 
-                        If plot.PD.NumGroups > ReportSettings.cc53caf646c9bb3b6f555269dc7d8cf3c Then
-                            If group = ReportSettings.cc53caf646c9bb3b6f555269dc7d8cf3c Then plot.Symbols.Group(group).Text = plot.Symbols.Group(group).Text & StringTable.GetString(433444)
+                        If plot.PD.NumGroups > ReportSettings.LegendGroupLimit Then
+                            If group = ReportSettings.LegendGroupLimit Then plot.Symbols.Group(group).Text = plot.Symbols.Group(group).Text & StringTable.GetString(433444)
                         End If
                     Next
 
@@ -994,7 +994,7 @@ Namespace Reporting
                 Next
                 ' The distinct-value outputs fill from index 1; the 1.0 weights make each point
                 ' count once.
-                ProgressReporter.c7fff3a7a48ff649b751e9c3f159cb357(pointCount, angles, weights, distinctCount, distinctValues, distinctCounts, freqTotal)
+                ProgressReporter.TabulateWithTotal(pointCount, angles, weights, distinctCount, distinctValues, distinctCounts, freqTotal)
 
                 ' maxCount is the tallest stack over all groups and sets the spacing, as
                 ' maxBinCount does for bins.
@@ -1019,7 +1019,7 @@ Namespace Reporting
                         Next
                         ReDim Preserve groupAngles(groupSize)
                         ReDim Preserve weights(groupSize)
-                        ProgressReporter.c7fff3a7a48ff649b751e9c3f159cb357(groupSize, groupAngles, weights, groupDistinct, groupValues, groupCounts, groupTotal)
+                        ProgressReporter.TabulateWithTotal(groupSize, groupAngles, weights, groupDistinct, groupValues, groupCounts, groupTotal)
                         groupMax = CInt(groupCounts.Max())
 
                         For valueIndex = 1 To distinctCount
@@ -1258,7 +1258,7 @@ Namespace Reporting
 
                 If counts(groupIndex) > 0 Then
                     ' The helper receives the mean sine and the mean cosine, in that order.
-                    meanAngles(groupIndex) = MathHelper.c97f5df9924da1741bd00260a24960f6d(sinSums(groupIndex) / counts(groupIndex), cosSums(groupIndex) / counts(groupIndex))
+                    meanAngles(groupIndex) = MathHelper.ArcTangent2(sinSums(groupIndex) / counts(groupIndex), cosSums(groupIndex) / counts(groupIndex))
                     ' The helper's result is taken as radians and scaled to degrees.
                     meanAngles(groupIndex) = (360.0 * meanAngles(groupIndex)) / 6.28318530717958
                 Else
@@ -1967,7 +1967,7 @@ Namespace Reporting
                 If plot.InteriorObjectsBorders.Line.FormatSource = FENBEFEN.Enums._ObjectFormatSource.Group Then
                     If plot.InteriorObjectsFills.FormatSource = FENBEFEN.Enums._ObjectFormatSource.SingleBase Then
                         border.Fill = DirectCast(plot.InteriorObjectsFills.Group(0).Fill.Clone(), ScatterPlots.FillStructure)
-                    ElseIf group <= ReportSettings.cc53caf646c9bb3b6f555269dc7d8cf3c Then
+                    ElseIf group <= ReportSettings.LegendGroupLimit Then
                         border.Fill = DirectCast(plot.InteriorObjectsFills.Group(group).Fill.Clone(), ScatterPlots.FillStructure)
                     End If
                 End If
@@ -1990,7 +1990,7 @@ Namespace Reporting
 
             ' The pie diameter works out to setting * 1.1 * 0.012 * 30 * 2 * radius, i.e. 0.792 *
             ' setting * radius.
-            halfSize = ReportSettings.c7b54bb0f409470abe26def15cdc43177 * sizeFactor
+            halfSize = ReportSettings.PieSizeFactor * sizeFactor
             wedgeRadius = radius
             halfSize = halfSize * wedgeRadius * lineScale
             shadowSize = shadowSize * wedgeRadius * lineScale
@@ -2101,7 +2101,7 @@ Namespace Reporting
                 End If
             End If
 
-            halfSize = ReportSettings.c7b54bb0f409470abe26def15cdc43177 * sizeFactor
+            halfSize = ReportSettings.PieSizeFactor * sizeFactor
             ' The gradient square is sized from bar plus base, so it covers the whole polygon.
             totalRadius = radius + baseRadius
             halfSize = halfSize * totalRadius * lineScale
@@ -2280,7 +2280,7 @@ Namespace Reporting
                 End If
             End If
 
-            halfSize = ReportSettings.c7b54bb0f409470abe26def15cdc43177 * sizeFactor
+            halfSize = ReportSettings.PieSizeFactor * sizeFactor
             fillRadius = radius
             halfSize = halfSize * fillRadius * lineScale
             shadowSize = shadowSize * fillRadius * lineScale
