@@ -9,8 +9,8 @@ Partial Public NotInheritable Class Prop2Inference2014
 
         OddsRatioCalculator.ComputeTableMeasures(Profile)
         ' The tests read the table's counts: group 1's successes and failures, then group 2's.
-        Profile.c2cc7103d59b7f98b50c889bb99eb3998 = Profile.Count11 : Profile.c6d0904ec9e67cbc4d86e4546c4a588bf = Profile.Count12
-        Profile.c80d8d5c09217a0777a2aea8333b31000 = Profile.Count21 : Profile.c61e6b93fd1192f21ae3f039a08c1e3c7 = Profile.Count22
+        Profile.Successes1 = Profile.Count11 : Profile.Failures1 = Profile.Count12
+        Profile.Successes2 = Profile.Count21 : Profile.Failures2 = Profile.Count22
         ProportionStatistics.FillPanelResults(Profile, _panelForm)
         ' The limits of the difference by the Wald and the corrected z (interval rows 7 and 6), and
         ' the odds ratio's logit limits without the added halves (row 72).

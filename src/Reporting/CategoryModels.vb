@@ -268,14 +268,14 @@ Partial Module CategoryModels
 
     <Serializable()> Structure HypothesisRowType
         Dim c0006bcc391eef26445ef58c235fbf2e0 As Integer
-        Dim c2cc7103d59b7f98b50c889bb99eb3998 As Integer
-        Dim c5a568cbe159aafb46b1913baf0574b44 As Double
-        Dim c61e6b93fd1192f21ae3f039a08c1e3c7 As Integer
-        Dim c6d0904ec9e67cbc4d86e4546c4a588bf As Integer
-        Dim c80d8d5c09217a0777a2aea8333b31000 As Integer
-        Dim cbecb62b07884bee5271475adb21e7cc7 As Double
+        Dim Successes1 As Integer
+        Dim NullOddsRatio As Double
+        Dim Failures2 As Integer
+        Dim Failures1 As Integer
+        Dim Successes2 As Integer
+        Dim NullDifference As Double
         Dim cdefd5d64f0fb4482c0bfc0f41283fdf1 As Integer
-        Dim ce00ee8455c140746115b80825a0023ac As Double
+        Dim NullRatio As Double
     End Structure
 
     <Serializable()> Structure IntervalOptionType
@@ -644,57 +644,57 @@ Partial Module CategoryModels
         Dim BoxGraphClrs As Double
         Dim BvsAGraphClrs As Double
         Dim c0006bcc391eef26445ef58c235fbf2e0 As Integer
-        Dim c05782cb07ef4d8e6be644b36f6a87402 As Integer
-        Dim c060f26569ec977afd6a0c20c325a43a6 As Integer
-        Dim c2364d1f0d2cf8f9a87ae2f4f1b5d1028 As Integer
-        Dim c23782498bba95cec0c8d5e38b5318831 As Integer
-        Dim c2cc7103d59b7f98b50c889bb99eb3998 As Integer
-        Dim c324b5a93a2823916d1fb6ead8e773191 As Integer
-        Dim c40264372bdfef5e36352a1746a609764 As Integer
-        Dim c40ad80a7ba67d7e4a881062ac5852001 As Integer
-        Dim c4769fc3994d145c5477fba2c19b6af88 As Integer
-        Dim c5a568cbe159aafb46b1913baf0574b44 As Integer
-        Dim c61e6b93fd1192f21ae3f039a08c1e3c7 As Integer
-        Dim c631f1f7157f2a9a80228cceff4d69fdb As Integer
-        Dim c6d0904ec9e67cbc4d86e4546c4a588bf As Integer
-        Dim c6f7086f250b6875b06ed751866e5284c As Integer
-        Dim c707e1e12ab556973b91cae842d2b6573 As Integer
-        Dim c7fbdf1b7e9bd0647b667f6b663266b2a As Integer
-        Dim c80d8d5c09217a0777a2aea8333b31000 As Integer
-        Dim c83adc4c738f4f1ced24ff5c6ea7b25a1 As Integer
-        Dim c8d03711ec30f119568d8d308ba71abf7 As Integer
-        Dim c8db94bc641ff7676491e3d8d3f4be319 As Integer
-        Dim c983c09b2583b5230b9ec292650216dab As Integer
-        Dim c988721a433dd1cc3b31e9b1db7d2c80d As Integer
-        Dim c9d5242e1692986981eb826091e722908 As Integer
-        Dim cab7f978d03458bc2d5bd8810980214b6 As Integer
+        Dim DoExactRatioGN As Integer
+        Dim RatioSectionRatio2 As Integer
+        Dim OddsSectionRatio1 As Integer
+        Dim ExactEqualityOption1 As Integer
+        Dim Successes1 As Integer
+        Dim EquivalenceSection As Integer
+        Dim DoExactDiffMN As Integer
+        Dim ExactEqualityOption3 As Integer
+        Dim DoExactEqualityTest As Integer
+        Dim NullOddsRatio As Integer
+        Dim Failures2 As Integer
+        Dim OddsSectionDifference2 As Integer
+        Dim Failures1 As Integer
+        Dim ReservedSection As Integer
+        Dim DoAsymptoticTests As Integer
+        Dim DoExactOddsMN As Integer
+        Dim Successes2 As Integer
+        Dim DoExactTests As Integer
+        Dim DoOddsRatioTests As Integer
+        Dim DoExactDiffFM As Integer
+        Dim EqualitySection As Integer
+        Dim OddsSectionDifference1 As Integer
+        Dim RatioSectionRatio1 As Integer
+        Dim TestAlpha As Integer
         Dim CaClrs As Double
-        Dim cb18cf0e64792c575ee9df6295df581d7 As Integer
-        Dim cb1f5e7a4dc2bf75420f31e894d269207 As Integer
-        Dim cb27bfec6da973f30f30bca27bb2fed34 As Integer
-        Dim cb45e009f80ad20b69efeea19d645a487 As Integer
-        Dim cb780158390911074cf1528a5e7bddc12 As Integer
-        Dim cb996eaed411814c3c4b05cfdbb5d1a14 As Integer
-        Dim cbecb62b07884bee5271475adb21e7cc7 As Integer
-        Dim cc5ced84d05c4ed8b41e766cf05e09755 As Integer
-        Dim cd01a0d4f5b52e7f0460837ada5b1b83b As Integer
-        Dim cd5120978d5ec5bee295d5ef430e84515 As Integer
-        Dim cd7608fc329de7adad6f4571a82cd7bcc As Integer
-        Dim cd934bff63f9d80635c586303f029540c As Integer
-        Dim cd988937fe40b2de69cf2b7ca13afb3d3 As Integer
-        Dim cdae12603e7efb07cb582d545c5a4551e As Integer
-        Dim cdc4b1b2accee68db23845acf9988a6be As Integer
-        Dim cde0cea0086047c5f7563ccb263948db1 As Integer
+        Dim RatioSectionDifference1 As Integer
+        Dim RatioSectionOddsRatio2 As Integer
+        Dim DoRatioTests As Integer
+        Dim DoExactRatioMN As Integer
+        Dim ExactEqualityOption4 As Integer
+        Dim DoExactOddsFM As Integer
+        Dim NullDifference As Integer
+        Dim OddsSectionOddsRatio2 As Integer
+        Dim DoExactDiffGN As Integer
+        Dim OddsSectionOddsRatio1 As Integer
+        Dim OddsSectionRatio2 As Integer
+        Dim RatioSection As Integer
+        Dim DoDifferenceTests As Integer
+        Dim DoExactRatioFM As Integer
+        Dim ExactEqualityOption2 As Integer
+        Dim RatioSectionOddsRatio1 As Integer
         Dim cdefd5d64f0fb4482c0bfc0f41283fdf1 As Integer
-        Dim ce00ee8455c140746115b80825a0023ac As Integer
-        Dim ce2301b5be575944915bca95b9e27d0fe As HypothesisRowType
-        Dim ce95b6ead8e05cfe06f1e5eda9a5ab6c9 As Integer
-        Dim ced2d0391d8d26a3094fccf5f3f2e600e As Integer
+        Dim NullRatio As Integer
+        Dim HypothesisRow As HypothesisRowType
+        Dim RatioSectionDifference2 As Integer
+        Dim OddsSection As Integer
         Dim CellA As Double
         Dim CellB As Double
         Dim CellC As Double
         Dim CellD As Double
-        Dim cf3d9a3f7b58891876597ebc9b482335f As Integer
+        Dim DoSectionTests As Integer
         Dim Ch2Lev As ConfidenceLimits.ConLimType
         Dim CIDiffObandTwoClrs As Double
         Dim cij As Double
@@ -1608,7 +1608,7 @@ Partial Module CategoryModels
 
         ' The hypothesis rows FillPanelResults fills (and the panel sizes by PageLimit) are the
         ' test rows the report reads.
-        Property c3f6f3f3a06c141041dcca45a14c35ada As TestStatisticType()
+        Property TestRows As TestStatisticType()
             Get
                 Return Tests
             End Get
@@ -1626,7 +1626,7 @@ Partial Module CategoryModels
             End Set
         End Property
 
-        ReadOnly Property ca012227bf09ff04f1fe323a28e304ac8 As Integer
+        ReadOnly Property TestRowCount As Integer
             Get
                 Return PageLimit
             End Get

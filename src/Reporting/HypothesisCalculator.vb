@@ -244,8 +244,8 @@ Module HypothesisCalculator
 
     ''' <summary>
     ''' Fills the test rows(testNumber) of the two proportions in row: successes and failures of
-    ''' group 1 (c2cc71..., c6d090...) and of group 2 (c80d8d..., c61e6b...), and the hypothesised
-    ''' difference (cbecb6...), ratio (ce00ee...) and odds ratio (c5a568...). Tests 1 to 24 are
+    ''' group 1 (Successes1, Failures1) and of group 2 (Successes2, Failures2), and the hypothesised
+    ''' difference (NullDifference), ratio (NullRatio) and odds ratio (NullOddsRatio). Tests 1 to 24 are
     ''' those of equal proportions: z tests of the difference (1-3 two-sided, lower, upper), the
     ''' Pearson (4), Yates (5) and likelihood-ratio (9) chi-squares, the continuity-corrected z
     ''' (6-8), the Miettinen-Nurminen score z (13-15), Fisher's exact test (16 doubled, 17 mid-p,
@@ -255,7 +255,7 @@ Module HypothesisCalculator
     ''' the test against each bound (TS1, Prob1 and TS2, Prob2) and their larger probability.
     ''' </summary>
     Sub FillHypothesisRow(ByVal testNumber As Integer, ByVal ratioSection As Integer, ByVal oddsSection As Integer, ByVal equalitySection As Integer, ByVal reserved As Integer, ByRef row As CategoryModels.HypothesisRowType, ByRef rows() As CategoryModels.TestStatisticType, ByVal panel As FENBEFEN.PanelFrm)
-        Dim cells() As Integer = {0, row.c2cc7103d59b7f98b50c889bb99eb3998, row.c6d0904ec9e67cbc4d86e4546c4a588bf, row.c80d8d5c09217a0777a2aea8333b31000, row.c61e6b93fd1192f21ae3f039a08c1e3c7}
+        Dim cells() As Integer = {0, row.Successes1, row.Failures1, row.Successes2, row.Failures2}
         Dim n1 As Double = cells(1) + cells(2), n2 As Double = cells(3) + cells(4)
         If n1 <= 0 OrElse n2 <= 0 OrElse rows Is Nothing OrElse testNumber > rows.GetUpperBound(0) Then Return
         ProgressReporter.DoEvents2()
@@ -325,7 +325,7 @@ Module HypothesisCalculator
                     Dim effect As Integer = position \ 6
                     Dim testType As Integer = ScoreTypes(effect)(position Mod 3)
                     Dim exact As Boolean = position Mod 6 >= 3
-                    Dim value As Double = If(effect = 0, row.cbecb62b07884bee5271475adb21e7cc7, If(effect = 1, row.ce00ee8455c140746115b80825a0023ac, row.c5a568cbe159aafb46b1913baf0574b44))
+                    Dim value As Double = If(effect = 0, row.NullDifference, If(effect = 1, row.NullRatio, row.NullOddsRatio))
                     With rows(testNumber)
                         If section < 3 Then
                             ScoreTest(testType, effect, value, exact, If(section = 0, 0, If(testNumber > 100, -1, 1)), cells, .Ts, .Prob)

@@ -1186,35 +1186,35 @@ StepStage:
 
         ''' <summary>
         ''' Runs each selected test through FillHypothesisRow in a fixed order. In the ratio and
-        ''' odds ratio sections, three fields of opts.ce2301b5be575944915bca95b9e27d0fe are replaced
+        ''' odds ratio sections, three fields of opts.HypothesisRow are replaced
         ''' by a first trio of values and then by a second trio. Test numbers above 100 in those
         ''' sections run with the second trio.
         ''' </summary>
         Public Sub FillPanelResults(ByRef opts As CategoryModels.ReportOptions, ByVal panel As FENBEFEN.PanelFrm)
             'Compute every requested hypothesis test and fill its row of the report.
 
-            BrentSolver.InitTable(opts.ce2301b5be575944915bca95b9e27d0fe)
+            BrentSolver.InitTable(opts.HypothesisRow)
 
             ' These nine values are assigned after the BrentSolver call. Anything that call left
             ' in these fields is therefore replaced by the opts values.
-            opts.ce2301b5be575944915bca95b9e27d0fe.cbecb62b07884bee5271475adb21e7cc7 = opts.cbecb62b07884bee5271475adb21e7cc7
-            opts.ce2301b5be575944915bca95b9e27d0fe.ce00ee8455c140746115b80825a0023ac = opts.ce00ee8455c140746115b80825a0023ac
-            opts.ce2301b5be575944915bca95b9e27d0fe.c5a568cbe159aafb46b1913baf0574b44 = opts.c5a568cbe159aafb46b1913baf0574b44
-            opts.ce2301b5be575944915bca95b9e27d0fe.c2cc7103d59b7f98b50c889bb99eb3998 = opts.c2cc7103d59b7f98b50c889bb99eb3998
-            opts.ce2301b5be575944915bca95b9e27d0fe.c6d0904ec9e67cbc4d86e4546c4a588bf = opts.c6d0904ec9e67cbc4d86e4546c4a588bf
-            opts.ce2301b5be575944915bca95b9e27d0fe.c80d8d5c09217a0777a2aea8333b31000 = opts.c80d8d5c09217a0777a2aea8333b31000
-            opts.ce2301b5be575944915bca95b9e27d0fe.c61e6b93fd1192f21ae3f039a08c1e3c7 = opts.c61e6b93fd1192f21ae3f039a08c1e3c7
-            opts.ce2301b5be575944915bca95b9e27d0fe.c0006bcc391eef26445ef58c235fbf2e0 = opts.c0006bcc391eef26445ef58c235fbf2e0
-            opts.ce2301b5be575944915bca95b9e27d0fe.cdefd5d64f0fb4482c0bfc0f41283fdf1 = opts.cdefd5d64f0fb4482c0bfc0f41283fdf1
+            opts.HypothesisRow.NullDifference = opts.NullDifference
+            opts.HypothesisRow.NullRatio = opts.NullRatio
+            opts.HypothesisRow.NullOddsRatio = opts.NullOddsRatio
+            opts.HypothesisRow.Successes1 = opts.Successes1
+            opts.HypothesisRow.Failures1 = opts.Failures1
+            opts.HypothesisRow.Successes2 = opts.Successes2
+            opts.HypothesisRow.Failures2 = opts.Failures2
+            opts.HypothesisRow.c0006bcc391eef26445ef58c235fbf2e0 = opts.c0006bcc391eef26445ef58c235fbf2e0
+            opts.HypothesisRow.cdefd5d64f0fb4482c0bfc0f41283fdf1 = opts.cdefd5d64f0fb4482c0bfc0f41283fdf1
 
             Dim savedValue1 As Double, savedValue3 As Double, savedValue2 As Double
             Dim row As Integer
             Dim testNumber As Integer
 
             'Initialize the hypothesis probabilities.
-            For row = 1 To opts.ca012227bf09ff04f1fe323a28e304ac8
-                With opts.c3f6f3f3a06c141041dcca45a14c35ada(row)
-                    .Alpha = opts.cab7f978d03458bc2d5bd8810980214b6
+            For row = 1 To opts.TestRowCount
+                With opts.TestRows(row)
+                    .Alpha = opts.TestAlpha
                     .Prob = -1.7E+308
                     .Ts = -1.7E+308
                     .Value = -1.7E+308
@@ -1222,477 +1222,477 @@ StepStage:
             Next
 
             testNumber = 1
-            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
             testNumber = 5
-            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
             testNumber = 9
-            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
             testNumber = 10
-            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
             testNumber = 13
-            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
             testNumber = 16
-            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
 
             ' And and Or act bitwise on these integer flags, so the first pair must share a set
             ' bit. With 0/1 flags, that means both are 1.
-            If (opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 And opts.c4769fc3994d145c5477fba2c19b6af88) <> 0 AndAlso (opts.cd988937fe40b2de69cf2b7ca13afb3d3 Or opts.cb27bfec6da973f30f30bca27bb2fed34) <> 0 AndAlso (opts.c23782498bba95cec0c8d5e38b5318831 = 1 Or opts.cdc4b1b2accee68db23845acf9988a6be = 1 Or opts.c40ad80a7ba67d7e4a881062ac5852001 = 1 Or opts.cb780158390911074cf1528a5e7bddc12 = 1) Then
+            If (opts.DoExactTests And opts.DoExactEqualityTest) <> 0 AndAlso (opts.DoDifferenceTests Or opts.DoRatioTests) <> 0 AndAlso (opts.ExactEqualityOption1 = 1 Or opts.ExactEqualityOption2 = 1 Or opts.ExactEqualityOption3 = 1 Or opts.ExactEqualityOption4 = 1) Then
                 testNumber = 21
-                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
             End If
 
-            If opts.c8d03711ec30f119568d8d308ba71abf7 <> 0 AndAlso (opts.cd934bff63f9d80635c586303f029540c Or opts.ced2d0391d8d26a3094fccf5f3f2e600e Or opts.c983c09b2583b5230b9ec292650216dab) <> 0 Then
+            If opts.DoOddsRatioTests <> 0 AndAlso (opts.RatioSection Or opts.OddsSection Or opts.EqualitySection) <> 0 Then
                 testNumber = 24
-                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
             End If
 
             ' The difference section uses the three fields as copied at the top. Only the ratio
             ' and odds ratio sections replace them.
-            If opts.cf3d9a3f7b58891876597ebc9b482335f <> 0 Then
+            If opts.DoSectionTests <> 0 Then
                 'Difference section
-                If opts.c983c09b2583b5230b9ec292650216dab <> 0 Then
-                    If opts.cd988937fe40b2de69cf2b7ca13afb3d3 <> 0 Then
+                If opts.EqualitySection <> 0 Then
+                    If opts.DoDifferenceTests <> 0 Then
                         testNumber = 41
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 49
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 55
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
-                        If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                            If opts.c8db94bc641ff7676491e3d8d3f4be319 <> 0 Then
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
+                        If opts.DoExactTests <> 0 Then
+                            If opts.DoExactDiffFM <> 0 Then
                                 testNumber = 43
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.c40264372bdfef5e36352a1746a609764 <> 0 Then
+                            If opts.DoExactDiffMN <> 0 Then
                                 testNumber = 69
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.cd01a0d4f5b52e7f0460837ada5b1b83b <> 0 Then
+                            If opts.DoExactDiffGN <> 0 Then
                                 testNumber = 70
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
                         End If
                     End If
 
-                    If opts.cb27bfec6da973f30f30bca27bb2fed34 <> 0 Then
+                    If opts.DoRatioTests <> 0 Then
                         testNumber = 42
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 52
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 58
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
-                        If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                            If opts.cdae12603e7efb07cb582d545c5a4551e <> 0 Then
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
+                        If opts.DoExactTests <> 0 Then
+                            If opts.DoExactRatioFM <> 0 Then
                                 testNumber = 71
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.cb45e009f80ad20b69efeea19d645a487 <> 0 Then
+                            If opts.DoExactRatioMN <> 0 Then
                                 testNumber = 44
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.c05782cb07ef4d8e6be644b36f6a87402 <> 0 Then
+                            If opts.DoExactRatioGN <> 0 Then
                                 testNumber = 72
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
                         End If
                     End If
 
-                    If opts.c8d03711ec30f119568d8d308ba71abf7 <> 0 Then
-                        If opts.c707e1e12ab556973b91cae842d2b6573 <> 0 Then
+                    If opts.DoOddsRatioTests <> 0 Then
+                        If opts.DoAsymptoticTests <> 0 Then
                             testNumber = 81
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             testNumber = 82
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         End If
-                        If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                            If opts.cb996eaed411814c3c4b05cfdbb5d1a14 <> 0 Then
+                        If opts.DoExactTests <> 0 Then
+                            If opts.DoExactOddsFM <> 0 Then
                                 testNumber = 91
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.c7fbdf1b7e9bd0647b667f6b663266b2a <> 0 Then
+                            If opts.DoExactOddsMN <> 0 Then
                                 testNumber = 92
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
                         End If
                     End If
                 End If
 
                 'Ratio section
-                If opts.cd934bff63f9d80635c586303f029540c <> 0 Then
+                If opts.RatioSection <> 0 Then
                     ' The current values are saved because this section overwrites them twice. The
                     ' odds ratio section and the final block must see them again afterwards.
-                    savedValue1 = opts.ce2301b5be575944915bca95b9e27d0fe.cbecb62b07884bee5271475adb21e7cc7
-                    savedValue2 = opts.ce2301b5be575944915bca95b9e27d0fe.ce00ee8455c140746115b80825a0023ac
-                    savedValue3 = opts.ce2301b5be575944915bca95b9e27d0fe.c5a568cbe159aafb46b1913baf0574b44
-                    opts.ce2301b5be575944915bca95b9e27d0fe.cbecb62b07884bee5271475adb21e7cc7 = opts.cb18cf0e64792c575ee9df6295df581d7
-                    opts.ce2301b5be575944915bca95b9e27d0fe.ce00ee8455c140746115b80825a0023ac = opts.c9d5242e1692986981eb826091e722908
-                    opts.ce2301b5be575944915bca95b9e27d0fe.c5a568cbe159aafb46b1913baf0574b44 = opts.cde0cea0086047c5f7563ccb263948db1
+                    savedValue1 = opts.HypothesisRow.NullDifference
+                    savedValue2 = opts.HypothesisRow.NullRatio
+                    savedValue3 = opts.HypothesisRow.NullOddsRatio
+                    opts.HypothesisRow.NullDifference = opts.RatioSectionDifference1
+                    opts.HypothesisRow.NullRatio = opts.RatioSectionRatio1
+                    opts.HypothesisRow.NullOddsRatio = opts.RatioSectionOddsRatio1
 
-                    If opts.cd988937fe40b2de69cf2b7ca13afb3d3 <> 0 Then
+                    If opts.DoDifferenceTests <> 0 Then
                         testNumber = 37
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 50
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 56
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
-                        If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                            If opts.c8db94bc641ff7676491e3d8d3f4be319 <> 0 Then
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
+                        If opts.DoExactTests <> 0 Then
+                            If opts.DoExactDiffFM <> 0 Then
                                 testNumber = 39
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.c40264372bdfef5e36352a1746a609764 <> 0 Then
+                            If opts.DoExactDiffMN <> 0 Then
                                 testNumber = 65
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.cd01a0d4f5b52e7f0460837ada5b1b83b <> 0 Then
+                            If opts.DoExactDiffGN <> 0 Then
                                 testNumber = 66
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
                         End If
                     End If
 
-                    If opts.cb27bfec6da973f30f30bca27bb2fed34 <> 0 Then
+                    If opts.DoRatioTests <> 0 Then
                         testNumber = 38
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 53
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 59
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
-                        If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                            If opts.cdae12603e7efb07cb582d545c5a4551e <> 0 Then
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
+                        If opts.DoExactTests <> 0 Then
+                            If opts.DoExactRatioFM <> 0 Then
                                 testNumber = 67
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.cb45e009f80ad20b69efeea19d645a487 <> 0 Then
+                            If opts.DoExactRatioMN <> 0 Then
                                 testNumber = 40
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.c05782cb07ef4d8e6be644b36f6a87402 <> 0 Then
+                            If opts.DoExactRatioGN <> 0 Then
                                 testNumber = 68
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
                         End If
                     End If
 
-                    If opts.c8d03711ec30f119568d8d308ba71abf7 <> 0 Then
-                        If opts.c707e1e12ab556973b91cae842d2b6573 <> 0 Then
+                    If opts.DoOddsRatioTests <> 0 Then
+                        If opts.DoAsymptoticTests <> 0 Then
                             testNumber = 83
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             testNumber = 84
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         End If
-                        If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                            If opts.cb996eaed411814c3c4b05cfdbb5d1a14 <> 0 Then
+                        If opts.DoExactTests <> 0 Then
+                            If opts.DoExactOddsFM <> 0 Then
                                 testNumber = 93
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.c7fbdf1b7e9bd0647b667f6b663266b2a <> 0 Then
+                            If opts.DoExactOddsMN <> 0 Then
                                 testNumber = 94
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
                         End If
                     End If
 
                     ' Second trio for the ratio section: tests 137 to 194 run with these values,
                     ' while 37 to 94 used the first trio.
-                    opts.ce2301b5be575944915bca95b9e27d0fe.cbecb62b07884bee5271475adb21e7cc7 = opts.ce95b6ead8e05cfe06f1e5eda9a5ab6c9
-                    opts.ce2301b5be575944915bca95b9e27d0fe.ce00ee8455c140746115b80825a0023ac = opts.c060f26569ec977afd6a0c20c325a43a6
-                    opts.ce2301b5be575944915bca95b9e27d0fe.c5a568cbe159aafb46b1913baf0574b44 = opts.cb1f5e7a4dc2bf75420f31e894d269207
+                    opts.HypothesisRow.NullDifference = opts.RatioSectionDifference2
+                    opts.HypothesisRow.NullRatio = opts.RatioSectionRatio2
+                    opts.HypothesisRow.NullOddsRatio = opts.RatioSectionOddsRatio2
 
-                    If opts.cd988937fe40b2de69cf2b7ca13afb3d3 <> 0 Then
+                    If opts.DoDifferenceTests <> 0 Then
                         testNumber = 137
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 150
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 156
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
-                        If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                            If opts.c8db94bc641ff7676491e3d8d3f4be319 <> 0 Then
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
+                        If opts.DoExactTests <> 0 Then
+                            If opts.DoExactDiffFM <> 0 Then
                                 testNumber = 139
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.c40264372bdfef5e36352a1746a609764 <> 0 Then
+                            If opts.DoExactDiffMN <> 0 Then
                                 testNumber = 165
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.cd01a0d4f5b52e7f0460837ada5b1b83b <> 0 Then
+                            If opts.DoExactDiffGN <> 0 Then
                                 testNumber = 166
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
                         End If
                     End If
 
-                    If opts.cb27bfec6da973f30f30bca27bb2fed34 <> 0 Then
+                    If opts.DoRatioTests <> 0 Then
                         testNumber = 138
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 153
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 159
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
-                        If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                            If opts.cdae12603e7efb07cb582d545c5a4551e <> 0 Then
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
+                        If opts.DoExactTests <> 0 Then
+                            If opts.DoExactRatioFM <> 0 Then
                                 testNumber = 167
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.cb45e009f80ad20b69efeea19d645a487 <> 0 Then
+                            If opts.DoExactRatioMN <> 0 Then
                                 testNumber = 140
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.c05782cb07ef4d8e6be644b36f6a87402 <> 0 Then
+                            If opts.DoExactRatioGN <> 0 Then
                                 testNumber = 168
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
                         End If
                     End If
 
-                    If opts.c8d03711ec30f119568d8d308ba71abf7 <> 0 Then
-                        If opts.c707e1e12ab556973b91cae842d2b6573 <> 0 Then
+                    If opts.DoOddsRatioTests <> 0 Then
+                        If opts.DoAsymptoticTests <> 0 Then
                             testNumber = 183
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             testNumber = 184
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         End If
-                        If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                            If opts.cb996eaed411814c3c4b05cfdbb5d1a14 <> 0 Then
+                        If opts.DoExactTests <> 0 Then
+                            If opts.DoExactOddsFM <> 0 Then
                                 testNumber = 193
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.c7fbdf1b7e9bd0647b667f6b663266b2a <> 0 Then
+                            If opts.DoExactOddsMN <> 0 Then
                                 testNumber = 194
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
                         End If
                     End If
 
                     'Restore values changed above back to normal.
-                    opts.ce2301b5be575944915bca95b9e27d0fe.cbecb62b07884bee5271475adb21e7cc7 = savedValue1
-                    opts.ce2301b5be575944915bca95b9e27d0fe.ce00ee8455c140746115b80825a0023ac = savedValue2
-                    opts.ce2301b5be575944915bca95b9e27d0fe.c5a568cbe159aafb46b1913baf0574b44 = savedValue3
+                    opts.HypothesisRow.NullDifference = savedValue1
+                    opts.HypothesisRow.NullRatio = savedValue2
+                    opts.HypothesisRow.NullOddsRatio = savedValue3
                 End If
                 'end ratio section
 
                 'Odds Ratio Section
-                If opts.ced2d0391d8d26a3094fccf5f3f2e600e <> 0 Then
+                If opts.OddsSection <> 0 Then
                     ' The values are saved again here, so this section restores whatever the ratio
                     ' section put back.
-                    savedValue1 = opts.ce2301b5be575944915bca95b9e27d0fe.cbecb62b07884bee5271475adb21e7cc7
-                    savedValue2 = opts.ce2301b5be575944915bca95b9e27d0fe.ce00ee8455c140746115b80825a0023ac
-                    savedValue3 = opts.ce2301b5be575944915bca95b9e27d0fe.c5a568cbe159aafb46b1913baf0574b44
-                    opts.ce2301b5be575944915bca95b9e27d0fe.cbecb62b07884bee5271475adb21e7cc7 = opts.c988721a433dd1cc3b31e9b1db7d2c80d
-                    opts.ce2301b5be575944915bca95b9e27d0fe.ce00ee8455c140746115b80825a0023ac = opts.c2364d1f0d2cf8f9a87ae2f4f1b5d1028
-                    opts.ce2301b5be575944915bca95b9e27d0fe.c5a568cbe159aafb46b1913baf0574b44 = opts.cd5120978d5ec5bee295d5ef430e84515
+                    savedValue1 = opts.HypothesisRow.NullDifference
+                    savedValue2 = opts.HypothesisRow.NullRatio
+                    savedValue3 = opts.HypothesisRow.NullOddsRatio
+                    opts.HypothesisRow.NullDifference = opts.OddsSectionDifference1
+                    opts.HypothesisRow.NullRatio = opts.OddsSectionRatio1
+                    opts.HypothesisRow.NullOddsRatio = opts.OddsSectionOddsRatio1
 
-                    If opts.cd988937fe40b2de69cf2b7ca13afb3d3 <> 0 Then
+                    If opts.DoDifferenceTests <> 0 Then
                         testNumber = 33
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 51
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 57
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
-                        If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                            If opts.c8db94bc641ff7676491e3d8d3f4be319 <> 0 Then
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
+                        If opts.DoExactTests <> 0 Then
+                            If opts.DoExactDiffFM <> 0 Then
                                 testNumber = 35
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.c40264372bdfef5e36352a1746a609764 <> 0 Then
+                            If opts.DoExactDiffMN <> 0 Then
                                 testNumber = 61
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.cd01a0d4f5b52e7f0460837ada5b1b83b <> 0 Then
+                            If opts.DoExactDiffGN <> 0 Then
                                 testNumber = 62
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
                         End If
                     End If
 
-                    If opts.cb27bfec6da973f30f30bca27bb2fed34 <> 0 Then
+                    If opts.DoRatioTests <> 0 Then
                         testNumber = 34
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 54
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 60
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
-                        If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                            If opts.cdae12603e7efb07cb582d545c5a4551e <> 0 Then
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
+                        If opts.DoExactTests <> 0 Then
+                            If opts.DoExactRatioFM <> 0 Then
                                 testNumber = 63
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.cb45e009f80ad20b69efeea19d645a487 <> 0 Then
+                            If opts.DoExactRatioMN <> 0 Then
                                 testNumber = 36
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.c05782cb07ef4d8e6be644b36f6a87402 <> 0 Then
+                            If opts.DoExactRatioGN <> 0 Then
                                 testNumber = 64
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
                         End If
                     End If
 
-                    If opts.c8d03711ec30f119568d8d308ba71abf7 <> 0 Then
-                        If opts.c707e1e12ab556973b91cae842d2b6573 <> 0 Then
+                    If opts.DoOddsRatioTests <> 0 Then
+                        If opts.DoAsymptoticTests <> 0 Then
                             testNumber = 85
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             testNumber = 86
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         End If
-                        If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                            If opts.cb996eaed411814c3c4b05cfdbb5d1a14 <> 0 Then
+                        If opts.DoExactTests <> 0 Then
+                            If opts.DoExactOddsFM <> 0 Then
                                 testNumber = 95
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.c7fbdf1b7e9bd0647b667f6b663266b2a <> 0 Then
+                            If opts.DoExactOddsMN <> 0 Then
                                 testNumber = 96
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
                         End If
                     End If
 
                     ' Second trio for the odds ratio section: tests 133 to 196 run with these
                     ' values.
-                    opts.ce2301b5be575944915bca95b9e27d0fe.cbecb62b07884bee5271475adb21e7cc7 = opts.c631f1f7157f2a9a80228cceff4d69fdb
-                    opts.ce2301b5be575944915bca95b9e27d0fe.ce00ee8455c140746115b80825a0023ac = opts.cd7608fc329de7adad6f4571a82cd7bcc
-                    opts.ce2301b5be575944915bca95b9e27d0fe.c5a568cbe159aafb46b1913baf0574b44 = opts.cc5ced84d05c4ed8b41e766cf05e09755
+                    opts.HypothesisRow.NullDifference = opts.OddsSectionDifference2
+                    opts.HypothesisRow.NullRatio = opts.OddsSectionRatio2
+                    opts.HypothesisRow.NullOddsRatio = opts.OddsSectionOddsRatio2
 
-                    If opts.cd988937fe40b2de69cf2b7ca13afb3d3 <> 0 Then
+                    If opts.DoDifferenceTests <> 0 Then
                         testNumber = 133
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 151
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 157
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
-                        If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                            If opts.c8db94bc641ff7676491e3d8d3f4be319 <> 0 Then
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
+                        If opts.DoExactTests <> 0 Then
+                            If opts.DoExactDiffFM <> 0 Then
                                 testNumber = 135
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.c40264372bdfef5e36352a1746a609764 <> 0 Then
+                            If opts.DoExactDiffMN <> 0 Then
                                 testNumber = 161
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.cd01a0d4f5b52e7f0460837ada5b1b83b <> 0 Then
+                            If opts.DoExactDiffGN <> 0 Then
                                 testNumber = 162
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
                         End If
                     End If
 
-                    If opts.cb27bfec6da973f30f30bca27bb2fed34 <> 0 Then
+                    If opts.DoRatioTests <> 0 Then
                         testNumber = 134
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 154
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 160
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
-                        If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                            If opts.cdae12603e7efb07cb582d545c5a4551e <> 0 Then
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
+                        If opts.DoExactTests <> 0 Then
+                            If opts.DoExactRatioFM <> 0 Then
                                 testNumber = 163
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.cb45e009f80ad20b69efeea19d645a487 <> 0 Then
+                            If opts.DoExactRatioMN <> 0 Then
                                 testNumber = 136
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.c05782cb07ef4d8e6be644b36f6a87402 <> 0 Then
+                            If opts.DoExactRatioGN <> 0 Then
                                 testNumber = 164
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
                         End If
                     End If
 
-                    If opts.c8d03711ec30f119568d8d308ba71abf7 <> 0 Then
-                        If opts.c707e1e12ab556973b91cae842d2b6573 <> 0 Then
+                    If opts.DoOddsRatioTests <> 0 Then
+                        If opts.DoAsymptoticTests <> 0 Then
                             testNumber = 185
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             testNumber = 186
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         End If
-                        If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                            If opts.cb996eaed411814c3c4b05cfdbb5d1a14 <> 0 Then
+                        If opts.DoExactTests <> 0 Then
+                            If opts.DoExactOddsFM <> 0 Then
                                 testNumber = 195
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.c7fbdf1b7e9bd0647b667f6b663266b2a <> 0 Then
+                            If opts.DoExactOddsMN <> 0 Then
                                 testNumber = 196
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
                         End If
                     End If
 
                     'Restore values changed above back to normal.
-                    opts.ce2301b5be575944915bca95b9e27d0fe.cbecb62b07884bee5271475adb21e7cc7 = savedValue1
-                    opts.ce2301b5be575944915bca95b9e27d0fe.ce00ee8455c140746115b80825a0023ac = savedValue2
-                    opts.ce2301b5be575944915bca95b9e27d0fe.c5a568cbe159aafb46b1913baf0574b44 = savedValue3
+                    opts.HypothesisRow.NullDifference = savedValue1
+                    opts.HypothesisRow.NullRatio = savedValue2
+                    opts.HypothesisRow.NullOddsRatio = savedValue3
                 End If
             End If
 
             ' This last block runs with the three fields as copied at the top, because both
             ' sections restore them before ending.
-            If opts.c324b5a93a2823916d1fb6ead8e773191 <> 0 Then
-                If opts.cd988937fe40b2de69cf2b7ca13afb3d3 <> 0 Then
-                    If opts.c707e1e12ab556973b91cae842d2b6573 <> 0 Then
+            If opts.EquivalenceSection <> 0 Then
+                If opts.DoDifferenceTests <> 0 Then
+                    If opts.DoAsymptoticTests <> 0 Then
                         testNumber = 45
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 73
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 74
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                     End If
-                    If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                        If opts.c8db94bc641ff7676491e3d8d3f4be319 <> 0 Then
+                    If opts.DoExactTests <> 0 Then
+                        If opts.DoExactDiffFM <> 0 Then
                             testNumber = 47
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         End If
-                        If opts.c40264372bdfef5e36352a1746a609764 <> 0 Then
+                        If opts.DoExactDiffMN <> 0 Then
                             testNumber = 75
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         End If
-                        If opts.cd01a0d4f5b52e7f0460837ada5b1b83b <> 0 Then
+                        If opts.DoExactDiffGN <> 0 Then
                             testNumber = 76
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         End If
                     End If
                 End If
 
-                If opts.cb27bfec6da973f30f30bca27bb2fed34 <> 0 Then
-                    If opts.c707e1e12ab556973b91cae842d2b6573 <> 0 Then
+                If opts.DoRatioTests <> 0 Then
+                    If opts.DoAsymptoticTests <> 0 Then
                         testNumber = 77
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 46
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 78
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                     End If
-                    If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                        If opts.cdae12603e7efb07cb582d545c5a4551e <> 0 Then
+                    If opts.DoExactTests <> 0 Then
+                        If opts.DoExactRatioFM <> 0 Then
                             testNumber = 79
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         End If
-                        If opts.cb45e009f80ad20b69efeea19d645a487 <> 0 Then
+                        If opts.DoExactRatioMN <> 0 Then
                             testNumber = 48
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         End If
-                        If opts.c05782cb07ef4d8e6be644b36f6a87402 <> 0 Then
+                        If opts.DoExactRatioGN <> 0 Then
                             testNumber = 80
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         End If
                     End If
                 End If
 
-                If opts.c8d03711ec30f119568d8d308ba71abf7 <> 0 Then
-                    If opts.c707e1e12ab556973b91cae842d2b6573 <> 0 Then
+                If opts.DoOddsRatioTests <> 0 Then
+                    If opts.DoAsymptoticTests <> 0 Then
                         testNumber = 87
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 88
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                     End If
-                    If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                        If opts.cb996eaed411814c3c4b05cfdbb5d1a14 <> 0 Then
+                    If opts.DoExactTests <> 0 Then
+                        If opts.DoExactOddsFM <> 0 Then
                             testNumber = 89
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         End If
-                        If opts.c7fbdf1b7e9bd0647b667f6b663266b2a <> 0 Then
+                        If opts.DoExactOddsMN <> 0 Then
                             testNumber = 90
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         End If
                     End If
                 End If
