@@ -628,7 +628,7 @@ Partial Public NotInheritable Class PanelFrm
                     If ControlDefs(Current_Item).DisabledFlag = 1 Then .Enabled = False : .BackColor = System.Drawing.SystemColors.Control
                     LayoutPanel1(DimCount).Controls.Add(Textbox1(Current_Item))
 
-                    AddHandler .TextChanged, AddressOf Me.OnTextBoxLeave2
+                    AddHandler .TextChanged, AddressOf Me.OnVariableFieldTextChanged
                     AddHandler .DoubleClick, AddressOf Me.OnFieldActivated
                     AddHandler .Enter, AddressOf OnFieldEntered
                     AddHandler .Leave, AddressOf Me.OnFieldLeaveReset
@@ -1166,10 +1166,10 @@ Partial Public NotInheritable Class PanelFrm
                     .ForeColor = Color.Black
 
                     ' The form's tooltip is read, the caption is attached to this button, and the
-                    ' tooltip is written back through SetToolTip2.
-                    tip = GetToolTip2()
+                    ' tooltip is written back through SetToolTip.
+                    tip = GetToolTip()
                     ToolTipHelper.AttachToolTip(tip, Button1(Current_Item), ControlDefs(Current_Item).ButtonCaption)
-                    SetToolTip2(tip)
+                    SetToolTip(tip)
 
                     'Disable button if disabled flag is set.
                     If ControlDefs(Current_Item).DisabledFlag = 1 Then
@@ -1923,9 +1923,9 @@ Partial Public NotInheritable Class PanelFrm
                             .Image = DpiScaler.ApplyOpacity(Icons.PlotSetup_ComboPlot_2, 1, True)
                     End Select
 
-                    tip = GetToolTip2()
+                    tip = GetToolTip()
                     ToolTipHelper.AttachToolTip(tip, Button1(Current_Item), ControlDefs(Current_Item).ButtonCaption)
-                    SetToolTip2(tip)
+                    SetToolTip(tip)
 
                     'Disable button if disabled flag is set.
                     If ControlDefs(Current_Item).DisabledFlag = 1 Then

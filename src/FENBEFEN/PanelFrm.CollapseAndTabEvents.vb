@@ -115,13 +115,13 @@ Partial Public NotInheritable Class PanelFrm
 			GetPanelI().Height = GetPanelCurvedD().Height + DpiScaler.ScaleValue(5)
 		End If
 
-		Dim Tip As ToolTip = GetToolTip2()
+		Dim Tip As ToolTip = GetToolTip()
 		Dim Target As Control = GetButtonA()
 		ToolTipHelper.SetToolTip(Tip, Target, CStr(If(Collapse, 45, 44)))
 		' The button and tooltip are written back through their setters after the tooltip text
 		' changes.
 		SetButtonA(DirectCast(Target, ButtonNC))
-		SetToolTip2(Tip)
+		SetToolTip(Tip)
 
 	End Sub
 
@@ -181,11 +181,11 @@ Partial Public NotInheritable Class PanelFrm
 		Else
 			GetButtonOrangeO().Image = DpiScaler.ApplyOpacity(Icons.Panel_Expand_Dark, 1, True)
 		End If
-		Dim Tip As ToolTip = GetToolTip2()
+		Dim Tip As ToolTip = GetToolTip()
 		Dim Target As Control = GetButtonOrangeO()
 		ToolTipHelper.SetToolTip(Tip, Target, If(Switch, StringTable.GetString(327484), StringTable.GetString(327449)))
 		SetButtonOrangeO(DirectCast(Target, ButtonOrange))
-		SetToolTip2(Tip)
+		SetToolTip(Tip)
 
 	End Sub
 

@@ -278,11 +278,11 @@ Partial Public NotInheritable Class PanelFrm
         Return MenuEntry08
     End Function
 
-    Friend Function GetMenuEntry09() As System.Windows.Forms.ToolStripMenuItem
+    Friend Function GetRecentMenu() As System.Windows.Forms.ToolStripMenuItem
         Return Menu_File_Recent
     End Function
 
-    Friend Function GetMenuEntry11() As System.Windows.Forms.ToolStripMenuItem
+    Friend Function GetAutoSaveSettingsMenu() As System.Windows.Forms.ToolStripMenuItem
         Return Menu_File_AutoSaveSettings
     End Function
 
@@ -434,7 +434,7 @@ Partial Public NotInheritable Class PanelFrm
         Return TitleLabel
     End Function
 
-    Friend Function GetToolTip2() As System.Windows.Forms.ToolTip
+    Friend Function GetToolTip() As System.Windows.Forms.ToolTip
         Return ToolTip1
     End Function
 
@@ -462,7 +462,7 @@ Partial Public NotInheritable Class PanelFrm
         MainPanel2 = value
     End Sub
 
-    Friend Sub SetToolTip2(ByVal value As System.Windows.Forms.ToolTip)
+    Friend Sub SetToolTip(ByVal value As System.Windows.Forms.ToolTip)
         ToolTip1 = value
     End Sub
 

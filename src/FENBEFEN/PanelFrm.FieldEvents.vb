@@ -10,7 +10,7 @@ Partial Public Class PanelFrm
 
 	Private _isUpdatingText As Integer
 
-	Private Sub OnTextBoxLeave2(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub OnVariableFieldTextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
 		' Handlers are shared by the whole field array, so the sender's position in Textbox1
 		' selects its ControlDefs entry.
 		Dim Index As Integer = System.Array.IndexOf(Me.Textbox1, eventSender)

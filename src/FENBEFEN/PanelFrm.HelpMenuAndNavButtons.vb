@@ -204,7 +204,7 @@ Partial Public NotInheritable Class PanelFrm
         AddHandler GetButtonOrangeM().Click, AddressOf OnNavButtonClick
         ' Outside the Home topic, button M borrows the tooltip of button A.
         If ReportSettings.Procs(ProcIdNum).Topic <> MenuSetup.HelpTopic.Home Then
-            GetToolTip2().SetToolTip(GetButtonOrangeM(), GetToolTip2().GetToolTip(GetButtonOrangeA()))
+            GetToolTip().SetToolTip(GetButtonOrangeM(), GetToolTip().GetToolTip(GetButtonOrangeA()))
         End If
 
         AddHandler GetButtonOrangeN().Click, AddressOf OnNavButtonClick

@@ -72,7 +72,7 @@ Partial Public NotInheritable Class PanelFrm
                 pnl.GetRedButton().Enabled = Not DoEnable
                 pnl.GetAboutMenu().Visible = DoEnable
                 pnl.GetMenuItemOne().Visible = Not DoEnable
-                pnl.GetMenuEntry11().Enabled = DoEnable
+                pnl.GetAutoSaveSettingsMenu().Enabled = DoEnable
             Else
                 pnl.GetGreenButton().Enabled = DoEnable
                 pnl.GetRedButton().Enabled = DoEnable
@@ -148,7 +148,7 @@ Partial Public NotInheritable Class PanelFrm
         For n = 1 To 20
             ProcMenuItems(n) = New ToolStripMenuItem(StringTable.GetString(253749) & CStr(n))
             ProcMenuItems(n).Name = StringTable.GetString(255982) & CStr(n)
-            GetMenuEntry09().DropDownItems.Add(ProcMenuItems(n))
+            GetRecentMenu().DropDownItems.Add(ProcMenuItems(n))
             AddHandler ProcMenuItems(n).Click, AddressOf MenuItem_Click
         Next n
 
@@ -160,7 +160,7 @@ Partial Public NotInheritable Class PanelFrm
         AddHandler GetAboutMenu().Click, AddressOf OnRunClick
         AddHandler GetMenuItemOne().Click, AddressOf OnRunClick
 
-        AddHandler GetMenuEntry11().Click, AddressOf OnExecuteClick
+        AddHandler GetAutoSaveSettingsMenu().Click, AddressOf OnExecuteClick
         AddHandler Menu_File.DropDownOpening, AddressOf UpdateMenuChecks
         AddHandler GetMenuEntry14().Click, AddressOf OnToggleFlagClick
 
@@ -351,7 +351,7 @@ Partial Public NotInheritable Class PanelFrm
     ''' Any nonzero setting shows as checked, not only 1.
     ''' </summary>
     Private Sub UpdateMenuChecks(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        GetMenuEntry11().Checked = (ReportSettings.gwarnEMA <> 0)
+        GetAutoSaveSettingsMenu().Checked = (ReportSettings.gwarnEMA <> 0)
         GetMenuEntry14().Checked = (ReportSettings.StatusBarControl <> 0)
     End Sub
 

@@ -316,9 +316,9 @@ Partial Public NotInheritable Class PanelFrm
         InitializeTemplateNotes()
 
         NoteWriter.ToolTipsOnForm(Me)
-        Dim ToolTips As ToolTip = GetToolTip2()
+        Dim ToolTips As ToolTip = GetToolTip()
         ToolTipHelper.Panel_SetToolTips(ToolTips, Me)
-        SetToolTip2(ToolTips)
+        SetToolTip(ToolTips)
 
         SeriesBuilder.ShowWaitCursor()
 

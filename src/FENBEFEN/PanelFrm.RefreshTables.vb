@@ -275,8 +275,8 @@ Partial Public NotInheritable Class PanelFrm
 						j = j + 1
 					Next i
 					
-					HideDataStats1(tmp.LegendLocation, tmp.Rows)
-					HideDataStats1(tmp.TitleLocation, tmp.Width)
+					HideDataStatsWithoutFooter(tmp.LegendLocation, tmp.Rows)
+					HideDataStatsWithoutFooter(tmp.TitleLocation, tmp.Width)
 					
 					Label1(152).Visible = True
 				Else
@@ -337,8 +337,8 @@ Partial Public NotInheritable Class PanelFrm
 						Label1(i).Text = ""
 					Next i
 					
-					HideDataStats2(tmp.LegendLocation, tmp.Rows)
-					HideDataStats2(tmp.TitleLocation, tmp.Width)
+					HideDataStatsWithFooter(tmp.LegendLocation, tmp.Rows)
+					HideDataStatsWithFooter(tmp.TitleLocation, tmp.Width)
 					
 					Label1(153).Visible = True
 				End If
@@ -409,7 +409,7 @@ Partial Public NotInheritable Class PanelFrm
 		End If
 	End Sub
 	
-	Public Sub HideDataStats1(ByVal Location As Enums._ItemLoc, ByVal NumItems As Integer)
+	Public Sub HideDataStatsWithoutFooter(ByVal Location As Enums._ItemLoc, ByVal NumItems As Integer)
 		If Location = Enums._ItemLoc.Row Then
 			' Keeps the first NumItems rows. For example, NumItems 2 clears 179..196; NumItems 5
 			' or more starts past 196, so nothing is cleared.
@@ -428,7 +428,7 @@ Partial Public NotInheritable Class PanelFrm
 		End If
 	End Sub
 	
-	Public Sub HideDataStats2(ByVal Location As Enums._ItemLoc, ByVal NumItems As Integer)
+	Public Sub HideDataStatsWithFooter(ByVal Location As Enums._ItemLoc, ByVal NumItems As Integer)
 		If Location = Enums._ItemLoc.Row And NumItems = 1 Then
 			For i = 186 To 190
 				Label1(i).Text = ""

@@ -380,7 +380,7 @@ Partial Module ButtonMetrics
 
             Next
 
-            .GetMenuEntry09().Visible = (count > 0)
+            .GetRecentMenu().Visible = (count > 0)
         End With
     End Sub
 
