@@ -398,7 +398,7 @@ Namespace FENBEFEN
 
             ' The matrix prints before the row and column listings. Option 14 controls the matrix
             ' and option 13 controls both listings.
-            If Me.OptionTable(14).ParagraphValues(0) <> 0 Then Outmatrix3()
+            If Me.OptionTable(14).ParagraphValues(0) <> 0 Then WriteCostMatrix()
             If Me.OptionTable(13).ParagraphValues(0) <> 0 Then
                 ModelDiagnostics()
                 PredictedValues()
@@ -571,7 +571,7 @@ ShowError:
         ''' Prints the cost matrix A for the accepted rows and the NumVar columns, headed by the
         ''' column variable names.
         ''' </summary>
-        Private Sub Outmatrix3()
+        Private Sub WriteCostMatrix()
             Dim F As MatrixPrinter.MatPrintType
             Dim ColTitles() As String
             Dim Col As Integer

@@ -386,8 +386,8 @@ Public NotInheritable Class TransAlgCode
         NoteWriter.AppendText(AnalysisPanel.RichTextBox_Notes, StringTable.GetString(798108))
 
         ReportSettings.PageLayout.PageBreakFlag = 0
-        If OptionTable(14).ParagraphValues(0) <> 0 Then TransAlgCode2()
-        If OptionTable(13).ParagraphValues(0) <> 0 Then TransAlgCode3()
+        If OptionTable(14).ParagraphValues(0) <> 0 Then WriteCostMatrix()
+        If OptionTable(13).ParagraphValues(0) <> 0 Then WriteShipmentMatrix()
         Call ReportPrinter.ReserveSectionSlots(IsComputed, Pages, SectionList, LabelTable)
         AnalysisPanel.WriteProcSettingsReport(1, ReportSection)
 endx0:
@@ -409,7 +409,7 @@ ErrMsgx:
     ''' This prints the cost matrix using the current ConstrNum and NumIDs, so any slack row or
     ''' column added above is included.
     ''' </summary>
-    Private Sub TransAlgCode2()
+    Private Sub WriteCostMatrix()
 
         Dim p1 As MatrixPrinter.MatPrintType
         Dim iv As Integer
@@ -462,7 +462,7 @@ ErrMsgx:
     ''' This prints the shipment matrix with margins. The extra column holds the row totals, the
     ''' extra row holds the column totals, and the corner holds the sum of all shipments.
     ''' </summary>
-    Private Sub TransAlgCode3()
+    Private Sub WriteShipmentMatrix()
 
         Dim p2 As MatrixPrinter.MatPrintType
         Dim iv As Integer
