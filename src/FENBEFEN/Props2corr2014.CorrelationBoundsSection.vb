@@ -4,7 +4,7 @@ Namespace FENBEFEN
 Partial Public NotInheritable Class Props2corr2014
 
 
-    Private Sub BuildReport2()
+    Private Sub WriteCorrelationComparison()
 
 
         ' A zero HPosit skips the whole section, including the title block, so nothing is written

@@ -9,7 +9,7 @@ Partial Public NotInheritable Class Props2corr2014
     ''' report: each chosen test result (EighthStat, NinthStat) with its estimate, confidence
     ''' limits, probability and decision. Nothing is written when neither is chosen.
     ''' </summary>
-    Private Sub ApplyLayout2()
+    Private Sub WriteDifferenceTests()
         If (_cellRow.OptionFive Or _cellRow.OptionSix) = 0 Then Exit Sub
         ReportSettings.PageLayout.OutputWidth = 6
         _document.TitleRuler = _rulers(2)

@@ -3,7 +3,7 @@ Imports Reporting
 Namespace FENBEFEN
 Partial Public NotInheritable Class Props2corr2014
 
-    Private Sub BuildLayout2()
+    Private Sub WriteSummarySection()
 
         _lookupOffset = 0
 

@@ -109,7 +109,7 @@ Partial Public NotInheritable Class Props2corr2014
                 _document.Ptt.Title = Reporting.StringTable.GetString(1194309)
         End Select
 
-        BuildLayout2()
+        WriteSummarySection()
         _calcState.ResetFlag = 0
         InitializeRulers()
         InitializeDefaults()

@@ -31,13 +31,13 @@ Partial Public NotInheritable Class Props2corr2014
 
         BuildSheet()
 
-        ApplyLayout2()
+        WriteDifferenceTests()
 
-        BuildLayout()
+        WriteAlternativeTest()
 
-        BuildReport2()
+        WriteCorrelationComparison()
 
-        ApplyLayout()
+        WriteCorrelationEstimates()
 
         '/////////////////////////////////////////////////////////////////////////////
 

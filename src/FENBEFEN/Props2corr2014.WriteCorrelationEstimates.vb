@@ -4,7 +4,7 @@ Namespace FENBEFEN
 Partial Public NotInheritable Class Props2corr2014
 
     ' Output
-    Private Sub ApplyLayout()
+    Private Sub WriteCorrelationEstimates()
 
         ' Output the Tables
         If _cellRow.CorrReportType Or _cellRow.CorrTestOfSignificance Then

@@ -8,7 +8,7 @@ Namespace FENBEFEN
     ''' alternative has its own show flag, and when that flag is zero nothing at all is added to the
     ''' document.
     ''' </summary>
-    Private Sub BuildLayout()
+    Private Sub WriteAlternativeTest()
       ' Zero is two-sided and one is lower-tailed. Every other value, including a negative one,
       ' falls to the upper-tailed branch.
       Select Case _cellRow.AlternativeType
