@@ -193,7 +193,7 @@ Partial Public NotInheritable Class TwoMeansGSa
                 NonparametricTests.Release(.M2.N, SC2, YL, .Nt2)
 
                 ComputeStageStats()
-                ComputeBoundaries2()
+                ComputeInformationTimes()
                 ' The bootstrap gets its own copies of the sorted data. _lastRow3 is a field, so
                 ' its last value stays after these loops.
                 If .T(0).Boot.Active <> 0.0# Then

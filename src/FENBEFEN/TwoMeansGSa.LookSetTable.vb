@@ -12,7 +12,7 @@ Partial Public NotInheritable Class TwoMeansGSa
     ''' first row and again after a page limit is reached. pBody is returned to the caller as the
     ''' number of lines written since the last heading.
     ''' </summary>
-    Private Sub FillSectionRows2(ByVal i As Integer, ByRef pBody As Integer)
+    Private Sub WritePowerSpendingTable(ByVal i As Integer, ByRef pBody As Integer)
         Dim k As Integer
         Dim pline As Integer = 0
         pBody = 0

@@ -6,7 +6,7 @@ Imports Reporting
 Namespace FENBEFEN
 Partial Public NotInheritable Class TwoMeansGSa
 	
-	Private Sub BuildReport2(ByVal lookIndex As Integer, ByRef rowsWritten As Integer)
+	Private Sub WriteInformationTable(ByVal lookIndex As Integer, ByRef rowsWritten As Integer)
 		Dim i, j As Integer
 		Dim titlesWritten As Integer
 		Dim ruler As ReportTypes.RulerType

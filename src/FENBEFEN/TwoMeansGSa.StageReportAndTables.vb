@@ -121,7 +121,7 @@ Partial Public NotInheritable Class TwoMeansGSa
 
     End Sub
 
-    Private Sub ComputeBoundaries2()
+    Private Sub ComputeInformationTimes()
         Dim EffectTime(_looks(0).NumStages) As Double
         Dim PctComplete(_looks(0).NumStages) As Double
         Dim Effect(_looks(0).NumStages) As Double

@@ -36,7 +36,7 @@ Namespace FENBEFEN
 				ComputeTwoMeans(_numStages, iwaR0)
 			End If
 			If _categoryCount <> 0 Then
-				BuildReport2(_numStages, iwaR0)
+				WriteInformationTable(_numStages, iwaR0)
 			End If
 			If _colorIndex <> 0 Then
 				' Designs 3 and 6 print tables 1, 2 and 3; the other designs from 1 to 9 print
@@ -120,13 +120,13 @@ Namespace FENBEFEN
 					ComputeTwoMeans(_numStages, iwaR0)
 				End If
 				If _axisOrder <> 0 Then
-					BuildReport2(_numStages, iwaR0)
+					WriteInformationTable(_numStages, iwaR0)
 				End If
 				If _gridLines <> 0 Then
 					FillSpendingTable(-1, _numStages, iwaR0)
 				End If
 				If _tickOffset <> 0 Then
-					FillSectionRows2(_numStages, iwaR0)
+					WritePowerSpendingTable(_numStages, iwaR0)
 				End If
 				If _zoomLevel <> 0 Then
 					FillSectionRows(_numStages, iwaR0)
