@@ -109,7 +109,7 @@ Partial Public NotInheritable Class Prop2Inference2014
         ' The group pointer is reset so that EvaluateGroups starts from the first group.
         Profile.GroupPointer = 0
         Call EvaluateGroups()
-        Call CountStatements()
+        Call WriteOptionalTables()
         Call RunChecks()
         Call WriteSectionHeaders()
 

@@ -9,7 +9,7 @@ Partial Public NotInheritable Class Prop2Inference2014
 	''' the group left TableOpen at 1. Groups are written in the order listed here, not by table
 	''' number, so moving a block moves its section in the report.
 	''' </summary>
-	Private Sub CountStatements()
+	Private Sub WriteOptionalTables()
 		' Every group's column count starts from this same base of 8, and the group's flag values
 		' are added on top.
 		Dim xCol As Integer = 8
