@@ -17,10 +17,10 @@ Namespace Reporting
                 WriteReportBody()
             End If
             If FontFlag <> 0 Then
-                BuildReport3()
+                WriteExcludedSales()
             End If
             If Capacity <> 0 Then
-                BuildReport2()
+                WriteSalesList()
             End If
             If SectionIndex <> 0 Then
                 WriteRatioReport()
@@ -67,7 +67,7 @@ Namespace Reporting
                 ' SampleIndices needs at least two elements. A value above 1 in slot 1 writes the
                 ' four summary sections; otherwise only the alternate page is built.
                 If SampleIndices(1) > 1 Then
-                    BuildSummaryPage2()
+                    WriteFactorSectionTitle()
                     WriteHeader()
                     WriteDetailReport()
                     WriteHeterogeneitySummary()

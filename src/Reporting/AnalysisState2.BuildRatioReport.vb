@@ -227,7 +227,7 @@ Partial Friend NotInheritable Class AnalysisState2
                 Options.CodeTitle = ""
                 LoadChartFields()
 
-                Calc1()
+                ComputeRatioStudy()
                 ' A calculation error with a single group ends the run through ShowMessage without
                 ' writing the report. With several groups the error is shown and cleared, and the
                 ' loop goes on.

@@ -89,7 +89,7 @@ Partial Friend NotInheritable Class AnalysisState2
     ''' <summary>
     ''' Writes the title, tab stops, section heading and column titles.
     ''' </summary>
-    Private Sub WriteHeader3()
+    Private Sub WriteResultsHeader()
 
         _sheet.TitleRuler = _rulers(1)
         ReportPrinter.WriteTitleBlock(_sheet)

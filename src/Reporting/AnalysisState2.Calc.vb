@@ -9,7 +9,7 @@ Partial Friend NotInheritable Class AnalysisState2
     ''' table (cell 0 holds all sales), fills each cell's statistics (FillCell) and, with two
     ''' levels or more, the tests across levels (CompareLevels). No sale leaves NumRowsFilled 0.
     ''' </summary>
-    Private Sub Calc1()
+    Private Sub ComputeRatioStudy()
         ErrorText = RatioName()
         ReadSales()
         If Options.NumRowsFilled = 0 Then Exit Sub

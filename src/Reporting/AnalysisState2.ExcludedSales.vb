@@ -7,7 +7,7 @@ Partial Friend NotInheritable Class AnalysisState2
     ''' Writes the excluded-sales section. With no excluded rows it writes only the criteria block;
     ''' otherwise it writes one row per excluded sale and repeats the header whenever a page fills.
     ''' </summary>
-    Private Sub BuildReport3()
+    Private Sub WriteExcludedSales()
         Dim lsGroup As String
 
         If RightOffset < 1 Then

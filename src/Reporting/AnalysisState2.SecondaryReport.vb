@@ -5,7 +5,7 @@ Partial Friend NotInheritable Class AnalysisState2
     ''' Both header writers set the same eight tab stops on ruler 7, so the four heading rows line
     ''' up with the data rows.
     ''' </summary>
-    Private Sub WriteHeader2()
+    Private Sub WriteSecondaryHeader()
         _sheet.TitleRuler = _rulers(1)
         ReportPrinter.WriteTitleBlock(_sheet)
         ReportPrinter.ApplyFormatting(_sheet, 1, 1)
@@ -30,7 +30,7 @@ Partial Friend NotInheritable Class AnalysisState2
         ' ReDim without Preserve clears every slot to Nothing. Slots 2 to 8 are refilled on each
         ' pass.
         ReDim _rowValues(11)
-        WriteHeader2()
+        WriteSecondaryHeader()
         LoadFactors()
         ' The loop runs _sampleCount + 1 times. For example, with 4 samples it makes 5 passes.
         For IterationCount = 1 To _sampleCount + 1
@@ -70,7 +70,7 @@ Partial Friend NotInheritable Class AnalysisState2
                 ' The header is repeated only while IterationCount < _sampleCount, so the last two
                 ' passes never start a new page, even past PageLimit.
                 If IterationCount < _sampleCount Then
-                    WriteHeader2()
+                    WriteSecondaryHeader()
                     _rowsWritten = _rowsPerPage
                 End If
             End If
@@ -84,7 +84,7 @@ Partial Friend NotInheritable Class AnalysisState2
         _footer = ""
     End Sub
     ''' <summary>
-    ''' This matches WriteHeader2 except for the section strings and the use of FormatName instead
+    ''' This matches WriteSecondaryHeader except for the section strings and the use of FormatName instead
     ''' of LegendText in both p-value headings.
     ''' </summary>
     Private Sub WriteSecondHeader()

@@ -90,7 +90,7 @@ Partial Friend NotInheritable Class AnalysisState2
 
 #Region "Bs"
 
-    Private Sub WriteReportHeader2()
+    Private Sub WritePrimaryHeader()
         _sheet.TitleRuler = _rulers(1)
         ReportPrinter.WriteTitleBlock(_sheet)
         ReportPrinter.ApplyFormatting(_sheet, 1, 1)
@@ -126,7 +126,7 @@ Partial Friend NotInheritable Class AnalysisState2
 
         ReDim _rowValues(11)
 
-        WriteReportHeader2()
+        WritePrimaryHeader()
         LoadFactors()
 
         For IterationCount = 1 To _sampleCount + 1
@@ -168,7 +168,7 @@ Partial Friend NotInheritable Class AnalysisState2
                 If IterationCount < _sampleCount Then
                     ' The heading is repeated on each new page, and the counter is reset to the
                     ' heading height, as on the first page.
-                    WriteReportHeader2()
+                    WritePrimaryHeader()
                     _rowsWritten = _rowsPerPage
                 End If
             End If

@@ -99,7 +99,7 @@ Partial Friend NotInheritable Class AnalysisState2
     ''' The list of the study's sales, after the excluded ones: data row, level, appraised value,
     ''' sale price (both blank for ratios read as such) and ratio, the headings repeated on each page.
     ''' </summary>
-    Private Sub BuildReport2()
+    Private Sub WriteSalesList()
         _sheet.FirstSectionTitle = 1
         _sectionState = 0
         Dim prices As Boolean = _ratioType <> FENBEFEN.Enums._RatioType.Ratios

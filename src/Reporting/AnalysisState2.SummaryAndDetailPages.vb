@@ -6,7 +6,7 @@ Namespace Reporting
         ' Class level declarations for use by all routines
 #End Region
 
-        Private Sub BuildSummaryPage2()
+        Private Sub WriteFactorSectionTitle()
             ' A non-zero Attempt selects the wider layout. The same flag appends the formula
             ' strings to each row label.
             If Attempt <> 0 Then

@@ -18,7 +18,7 @@ Partial Friend NotInheritable Class AnalysisState2
         _rowValues = New Object(11) {}
         Dim ColTypeC(11) As Color
         Dim CoeffTypeC As Color
-        WriteHeader3()
+        WriteResultsHeader()
 
         LoadFactors()
 
@@ -103,7 +103,7 @@ Partial Friend NotInheritable Class AnalysisState2
             ' The check fails once IterationCount reaches _sampleCount, so the last two passes
             ' never start a page.
             If _rowsWritten > ReportSettings.PageLayout.PageLimit AndAlso IterationCount < _sampleCount Then
-                WriteHeader3()
+                WriteResultsHeader()
                 ' After a header, the count restarts at the header's own rows.
                 _rowsWritten = _rowsPerPage
             End If
