@@ -25,7 +25,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
     ''' Builds one table with a block of rows for each group, one row for each enabled statistic in
     ''' SectionFlags(1 to 8).
     ''' </summary>
-    Private Sub BuildReport2()
+    Private Sub WriteGroupStatisticsTable()
         Dim flagIndex As Integer
         Dim styleIndex As Integer
         MatrixPrinter.ResetPrintType(PrintSettings)
@@ -279,7 +279,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
         For styleIndex = 0 To PrintSettings.LabelRuler.NumItems
             PrintSettings.LabelRuler.Style(styleIndex) = PrintExtras.ColumnJustifyType
         Next
-        ' Clears any row labels left in the shared PrintExtras by BuildReport2, so this table
+        ' Clears any row labels left in the shared PrintExtras by WriteGroupStatisticsTable, so this table
         ' prints without them.
         PrintExtras.NumRowLabels = 0
         ReDim PrintExtras.RowLabels(0)

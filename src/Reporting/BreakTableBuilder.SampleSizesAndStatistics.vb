@@ -1,7 +1,7 @@
 Imports System.Math
 Namespace Reporting
 Partial Friend NotInheritable Class BreakTableBuilder
-    Private Sub RenderChartFrame()
+    Private Sub WriteTitleAndSummaryStatistics()
         'report the title and sample sizes
         ReportSettings.PageLayout.OutputWidth = 17
         Header.TitleRuler = _rulers(1)

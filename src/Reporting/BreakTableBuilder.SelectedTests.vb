@@ -5,7 +5,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
     ''' a data summary and one table row per selected test. It returns before writing anything when
     ''' no test flag is set.
     ''' </summary>
-    Private Sub BuildReport3()
+    Private Sub WriteSelectedTests()
         '---------------------------------------------------------------------------
         ' Check for Errors and Invalid Data
         '---------------------------------------------------------------------------

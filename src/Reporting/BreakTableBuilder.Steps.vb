@@ -24,14 +24,14 @@ Partial Friend NotInheritable Class BreakTableBuilder
             ComputeStatistics()
             ComputeBounds()
             FooterValue = 0
-            BuildReport2()
+            WriteGroupStatisticsTable()
             For SectionIndex = 1 To 8
                 FooterValue = 0
                 If RowBreaks(SectionIndex) <> 0 Then BuildSummaryTable()
             Next SectionIndex
-            BuildReport3()
+            WriteSelectedTests()
             If Spacing <> 0 Then BuildReport()
-            If Inner <> 0 Then RenderChartFrame()
+            If Inner <> 0 Then WriteTitleAndSummaryStatistics()
             If Tick <> 0 Then
                 If Column <> 0 Then BuildRulerPanel(1)
                 If Line <> 0 Then BuildRulerPanel(2)

@@ -37,17 +37,17 @@ Partial Friend NotInheritable Class GroupTableBuilder
         _sheet.Ptt.Line1a = ""
         _sheet.Ptt.Line1b = ""
         _sheet.TitleRuler = _rulers(1)
-        If Checked(10) Then WriteGroupTable2()
+        If Checked(10) Then WriteSummaryTable()
         If Checked(11) Then BuildReport()
         If Checked(12) Then WriteReport()
-        If Checked(13) Then WriteGroupTable3()
-        If Checked(14) Then BuildReport3()
-        If Checked(15) Then BuildReport2()
+        If Checked(13) Then WriteEstimateTable()
+        If Checked(14) Then WriteDirectionAndLengthLimits()
+        If Checked(15) Then WriteGroupTestsTable()
         If Checked(16) Then WriteGroupTable()
         If Checked(17) Then Render()
-        If Checked(18) Then WriteReport3()
+        If Checked(18) Then WriteMeanAngleTests()
         If Checked(19) Then BuildTable()
-        If Checked(20) Then WriteReport2()
+        If Checked(20) Then WriteUniformScoresTest()
         If Checked(21) Then WriteFirstSection()
         If Checked(22) And _options.ShowCorr Then WriteSecondSection()
 

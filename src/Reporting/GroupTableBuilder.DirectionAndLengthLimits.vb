@@ -4,7 +4,7 @@ Option Explicit On
 Namespace Reporting
 Partial Friend NotInheritable Class GroupTableBuilder
 
-    Private Sub BuildReport3()
+    Private Sub WriteDirectionAndLengthLimits()
 
         _firstPass = 1
         _sheet.FirstSectionTitle = 1

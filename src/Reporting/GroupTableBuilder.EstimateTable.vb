@@ -13,7 +13,7 @@ Namespace Reporting
         ''' formatting. _sections and GroupRows must hold entries 1 to NumGroups, and index 0 is not
         ''' read.
         ''' </summary>
-        Private Sub WriteGroupTable3()
+        Private Sub WriteEstimateTable()
 
             '-  Set mark that new page if needed starts with title
             _firstPass = 1
@@ -117,7 +117,7 @@ Namespace Reporting
         ''' <summary>
         ''' Writes one row per group comparing the group's Kappa with _options.Kappa0, then the test
         ''' value and two probabilities. It needs the same 1 to NumGroups entries as
-        ''' WriteGroupTable3.
+        ''' WriteEstimateTable.
         ''' </summary>
         Private Sub BuildTable()
 
@@ -144,7 +144,7 @@ Namespace Reporting
                     ReportPrinter.SetRulerSevenTabStops(_rulers(2), 8, 0.5, 2.0, 3.1, 4.2 _
                               , 5.2, 6.2, 7.2, 7.8, 0 _
                               , 1, 1, 1, 1, 1, 1, 1)
-                    ' These stops differ from those WriteGroupTable3 puts on the same ruler, so
+                    ' These stops differ from those WriteEstimateTable puts on the same ruler, so
                     ' they are set again on each heading.
                     ReportPrinter.ApplyTabStops(_rulers(2), _sheet)
 

@@ -4,7 +4,7 @@ Option Explicit On
 Namespace Reporting
     Partial Friend NotInheritable Class GroupTableBuilder
 
-        Private Sub BuildReport2()
+        Private Sub WriteGroupTestsTable()
             ' Set to 1 so the title and headings are written on the first group (and after a break).
             _firstPass = 1
             _sheet.FirstSectionTitle = 1

@@ -1,7 +1,7 @@
 Namespace Reporting
 Partial Friend NotInheritable Class GroupTableBuilder
 
-    Private Sub WriteReport3()
+    Private Sub WriteMeanAngleTests()
 
         _firstPass = 1
 

@@ -6,7 +6,7 @@ Namespace Reporting
     ''' Prints one row per group. Column headings are printed on the first pass and again after a
     ''' page break.
     ''' </summary>
-    Private Sub WriteGroupTable2()
+    Private Sub WriteSummaryTable()
       _firstPass = 1
       _sheet.FirstSectionTitle = 1
 
@@ -42,7 +42,7 @@ Namespace Reporting
         _rowValues(5) = ValueFormatter.FormatValue(GroupRows(_groupIndex).CircularVariance, _numberFormat)
         _rowValues(6) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, GroupRows(_groupIndex).CircularStdDev, _options.DataType), _numberFormat)
         ' Column 7 is headed as the circular dispersion column of BuildReport, column 8 as the
-        ' concentration (kappa) of BuildTable and BuildReport3.
+        ' concentration (kappa) of BuildTable and WriteDirectionAndLengthLimits.
         _rowValues(7) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Dispersion, _numberFormat)
         _rowValues(8) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Kappa, _numberFormat)
 

@@ -2,7 +2,7 @@ Namespace Reporting
 
     Partial NotInheritable Class GroupTableBuilder
 
-        Private Sub WriteReport2()
+        Private Sub WriteUniformScoresTest()
             ' With one group or none there are no group means to compare, so nothing is written,
             ' not even the title.
             If _options.NumGroups <= 1 Then Exit Sub
