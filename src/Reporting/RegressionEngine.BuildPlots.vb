@@ -248,7 +248,7 @@ Partial Friend NotInheritable Class RegressionEngine
 		BuildMatrixPage()
 		ProgressReporter.DoEvents2()
 
-		WriteReport2()
+		WriteObservationReport()
 		ProgressReporter.DoEvents2()
 
 		WriteObservations()

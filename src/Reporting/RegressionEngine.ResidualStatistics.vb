@@ -214,7 +214,7 @@ Partial Friend NotInheritable Class RegressionEngine
         End If
     End Sub
 
-    Private Sub WriteReport2()
+    Private Sub WriteObservationReport()
         'This Procedure prints out the observation report
 
         If Height = 0 Then Exit Sub

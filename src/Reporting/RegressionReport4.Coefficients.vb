@@ -8,7 +8,7 @@ Partial Friend NotInheritable Class RegressionReport4
 	''' Writes a table with the intercept (index 0) and slope (index 1) in two columns, then the
 	''' fitted equation.
 	''' </summary>
-	Private Sub BuildReport2()
+	Private Sub WriteCoefficientTable()
 		' Notes = 0 gives width 21 and any other value gives 30, but only Notes = 1 adds the notes
 		' section below.
 		If _regression.Notes = 0 Then

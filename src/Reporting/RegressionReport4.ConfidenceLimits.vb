@@ -1,7 +1,7 @@
 Namespace Reporting
 Partial Friend NotInheritable Class RegressionReport4
 
-    Private Sub WriteReport3()
+    Private Sub WriteConfidenceLimits()
         'Confidence Limits on Y
         Dim Phrase As String
         ' Precision is the number of lines reserved for each block, at least 6 and one per alpha

@@ -49,16 +49,16 @@ Namespace Reporting
                 BuildSummaryReport()
             End If
             If RangeDescriptors(21).Values(0) <> 0 Then
-                BuildReport2()
+                WriteCoefficientTable()
             End If
 
             _regression.BT.Active = CDbl(RangeDescriptors(6).Values(0))
-            ' BT.N is set just before RunBootstrapRegression, and WriteReport3 runs only after the
+            ' BT.N is set just before RunBootstrapRegression, and WriteConfidenceLimits runs only after the
             ' bootstrap has run.
             If _regression.BT.Active <> 0 Then
                 _regression.BT.N = CInt(_regression.N)
                 RegressionMethods.RunBootstrapRegression(XValues, YVector, FrequencyWeights, _regression, OwnerPanel)
-                WriteReport3()
+                WriteConfidenceLimits()
             End If
 
             ' These notes are added at fixed points whatever sections are selected.
@@ -78,7 +78,7 @@ Namespace Reporting
                 BuildReport()
             End If
             If RangeDescriptors(25).Values(0) <> 0 Then
-                WriteReport2()
+                WriteSerialCorrelation()
             End If
             If RangeDescriptors(26).Values(0) <> 0 Then
                 PrintReport()

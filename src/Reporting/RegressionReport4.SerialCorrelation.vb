@@ -4,7 +4,7 @@ Namespace Reporting
         Private LabelArray As Object()
         Private SectionValues As Object()
 
-        Private Sub WriteReport2()
+        Private Sub WriteSerialCorrelation()
             ' The output width depends on whether notes are printed.
             If (_regression.Notes = 0) Then ReportSettings.PageLayout.OutputWidth = 20 Else ReportSettings.PageLayout.OutputWidth = 36
             _document.TitleRuler = _rulers(6)

@@ -77,7 +77,7 @@ Partial Friend NotInheritable Class ReportBuilder21
 
         ReportPrinter.ApplyFormatting(Sheet, 0, 0)
 
-        ' Blocks another section until the page check in WriteReport2 clears this flag.
+        ' Blocks another section until the page check in WriteAdjustmentRules clears this flag.
         IsBlockStart = 1
     End Sub
 
@@ -85,7 +85,7 @@ Partial Friend NotInheritable Class ReportBuilder21
     ''' Resets both flags so the first record always gets a full section with its title block. Later
     ''' sections come only from the page check below.
     ''' </summary>
-    Private Sub WriteReport2()
+    Private Sub WriteAdjustmentRules()
         IsBlockStart = 0
         FooterWritten = 0
         Sheet.FirstSectionTitle = 1

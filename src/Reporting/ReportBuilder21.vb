@@ -313,7 +313,7 @@ Partial Friend NotInheritable Class ReportBuilder21
 
             If _solverMode = 1 Then
                 NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(1288790) & LabelIndex)
-                WriteReport2()
+                WriteAdjustmentRules()
             End If
 
             If _stageIndex = 1 Then

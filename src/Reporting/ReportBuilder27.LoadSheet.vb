@@ -191,20 +191,20 @@ Partial Friend NotInheritable Class ReportBuilder27
             ' Fewer than two active rows leave the analysis arrays unallocated: notes and settings only.
             If (FirstGroupCount2 > 1) And (FirstGroupCount > 1) Then
             If FirstSectionCount > 0 Then
-                ' SectionKind is set before each call, so the same BuildReport2 runs up to three
+                ' SectionKind is set before each call, so the same WriteProfileTable runs up to three
                 ' times.
                 SectionKind = 1
-                BuildReport2()
+                WriteProfileTable()
                 ProgressReporter.DoEvents2()
             End If
             If SecondSectionCount > 0 Then
                 SectionKind = 2
-                BuildReport2()
+                WriteProfileTable()
             End If
             ProgressReporter.DoEvents2()
             If ThirdSectionCount > 0 Then
                 SectionKind = 3
-                BuildReport2()
+                WriteProfileTable()
                 ProgressReporter.DoEvents2()
             End If
 

@@ -8,7 +8,7 @@ Namespace Reporting
         ''' total row (column) holds the column (row) masses. Rows are PrimaryLabels, columns
         ''' _rowLabels, in either orientation that BuildStatistics chose.
         ''' </summary>
-        Private Sub BuildReport2()
+        Private Sub WriteProfileTable()
             Dim pt As MatrixPrinter.MatPrintType
             Dim data(FirstGroupCount2 + 1, FirstGroupCount + 1) As Double
             Dim rowNames(FirstGroupCount2 + 1) As String

@@ -2,7 +2,7 @@ Namespace Reporting
 Partial Friend NotInheritable Class ReportBuilder5
 
     'Regression Analysis
-    Private Sub BuildReport2()
+    Private Sub WriteAnovaTable()
 
         'This routine prints the Regression Analysis section
         Dim LL As Integer

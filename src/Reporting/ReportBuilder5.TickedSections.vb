@@ -58,7 +58,7 @@ Partial Friend NotInheritable Class ReportBuilder5
         End If
 
         If _dataRows(216).ParagraphValues(0) <> 0 Then WriteModelSummary()
-        If _dataRows(288).ParagraphValues(0) <> 0 Then BuildReport2()
+        If _dataRows(288).ParagraphValues(0) <> 0 Then WriteAnovaTable()
         If _dataRows(258).ParagraphValues(0) <> 0 Then WritePressSection()
         If _dataRows(255).ParagraphValues(0) <> 0 Then PopulateNormalityReport()
         If _dataRows(256).ParagraphValues(0) <> 0 Then BuildLayout()

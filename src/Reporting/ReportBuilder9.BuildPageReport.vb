@@ -39,7 +39,7 @@ Partial Friend NotInheritable Class ReportBuilder9
 
 
         ' With no factor from entry 6, a single response sets Number117 to 1, which later skips
-        ' the sections at BuildSectionTable to BuildReport4. With a factor, only one response is
+        ' the sections at BuildSectionTable to WriteVarianceComponents. With a factor, only one response is
         ' accepted.
         If Number109 = 0 Then
             If Number110 = 1 Then Number117 = 1
@@ -206,9 +206,9 @@ Partial Friend NotInheritable Class ReportBuilder9
             ProgressReporter.DoEvents2()
             If Number104 <> 0 Then BuildReport()
             ProgressReporter.DoEvents2()
-            If Number102 <> 0 Then BuildReport6()
+            If Number102 <> 0 Then BuildFactorBoxPlots()
             ProgressReporter.DoEvents2()
-            If Number103 <> 0 Then BuildReport5()
+            If Number103 <> 0 Then BuildLevelBoxPlots()
             ' Number108 is reset near the top, so the first-page header is set once per run.
             If Number108 = 0 Then
                 Number108 = 1
@@ -229,14 +229,14 @@ Partial Friend NotInheritable Class ReportBuilder9
             WriteStandardSectionsPage()
             ProgressReporter.DoEvents2()
             If Number105 <> 0 Then WriteSummaryRows()
-            If IntegerValue101 <> 0 Then BuildReport7()
-            If Number100 <> 0 Then BuildReport3()
+            If IntegerValue101 <> 0 Then WriteGroupMeans()
+            If Number100 <> 0 Then WriteVarianceTable()
             If Number117 = 0 Then
                 If Number99 <> 0 Then BuildSectionTable()
                 ProgressReporter.DoEvents2()
 
-                If Number98 <> 0 Then BuildReport2()
-                If Number97 <> 0 Then BuildReport4()
+                If Number98 <> 0 Then WriteVarianceIntervals()
+                If Number97 <> 0 Then WriteVarianceComponents()
                 ProgressReporter.DoEvents2()
             End If
 

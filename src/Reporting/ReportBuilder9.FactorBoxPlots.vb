@@ -3,7 +3,7 @@ Namespace Reporting
 
         ' ********************************************************************************
         ' Subroutine Declaration
-        Private Sub BuildReport6()
+        Private Sub BuildFactorBoxPlots()
 
             Number85 = 0
 

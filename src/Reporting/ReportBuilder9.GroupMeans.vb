@@ -2,7 +2,7 @@ Namespace Reporting
 Partial Friend NotInheritable Class ReportBuilder9
     Private Payloads01 As Object()
 
-    Private Sub BuildReport7()
+    Private Sub WriteGroupMeans()
         'calculates
         ReportSettings.PageLayout.OutputWidth = 9
         If CurrentItem.ValidCount > 0 Then

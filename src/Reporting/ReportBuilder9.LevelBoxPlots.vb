@@ -1,7 +1,7 @@
 Namespace Reporting
 Partial Friend NotInheritable Class ReportBuilder9
 
-    Private Sub BuildReport5()
+    Private Sub BuildLevelBoxPlots()
 
         Dim box As BoxPlotRendering.BoxPlotInStructure
 

@@ -114,7 +114,7 @@ Partial Friend NotInheritable Class ReportBuilder9
     ''' The variance components: for each source of BuildSectionTable its variance estimate with
     ''' its (1 - Real30) confidence limits and its share of the total variance.
     ''' </summary>
-    Private Sub BuildReport4()
+    Private Sub WriteVarianceComponents()
         Dim sources() As String = {Text15, StringTable.GetString(1070504), StringTable.GetString(1070316), StringTable.GetString(1070375), StringTable.GetString(1070406), StringTable.GetString(1070433), StringTable.GetString(1070448)}
         Dim lower() As Double = {Samples08(1), Samples08(2), Samples08(3), Real23, Samples08(4), Real20, Real14}
         Dim estimate() As Double = {Samples02(1), Samples02(2), Samples02(3), Real24, Samples02(4), Real21, Real15}

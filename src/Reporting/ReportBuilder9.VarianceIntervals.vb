@@ -2,7 +2,7 @@ Namespace Reporting
 Partial Friend NotInheritable Class ReportBuilder9
 
 
-	Private Sub BuildReport2()
+	Private Sub WriteVarianceIntervals()
 		' Every percentage column below divides by Real32, so a zero or negative value ends the
 		' section before anything is printed.
 		If Real32 <= 0 Then

@@ -6,7 +6,7 @@ Partial Friend NotInheritable Class ReportBuilder9
     ''' columns and a ratio column. Any other value selects the four-row layout computed from
     ''' Samples03 and scaled by Real35.
     ''' </summary>
-    Private Sub BuildReport3()
+    Private Sub WriteVarianceTable()
         ReportSettings.PageLayout.OutputWidth = 11
         Number23 = 0
         CurrentHeight.TitleRuler = Rulers(1)
