@@ -110,7 +110,7 @@ Partial Friend NotInheritable Class ReportBuilder11
         End If
     End Sub
 
-    Private Sub BuildReport2()
+    Private Sub WriteCollinearityTable()
         Dim Widths%()
         Dim Spacing#()
         Dim Ruler As ReportTypes.RulerType = Nothing

@@ -59,13 +59,13 @@ Partial Friend NotInheritable Class ReportBuilder11
         If _gridCells(288).ParagraphValues(0) <> 0 Then RenderReport()
         If _gridCells(258).ParagraphValues(0) <> 0 Then BuildSecondPage()
         If _gridCells(255).ParagraphValues(0) <> 0 Then FillNormalityTests()
-        If _gridCells(256).ParagraphValues(0) <> 0 Then BuildReport3()
+        If _gridCells(256).ParagraphValues(0) <> 0 Then WriteSerialCorrelation()
         If _gridCells(217).ParagraphValues(0) <> 0 Then BuildSecondaryReport()
         ' Fit statistics are written only for models with an intercept.
         If _gridCells(218).ParagraphValues(0) <> 0 And _regressionResult.Mdl.NoInt = 0 Then WriteFitStatistics()
         If _gridCells(219).ParagraphValues(0) <> 0 Then BuildReport()
         If _gridCells(220).ParagraphValues(0) <> 0 Then BuildPrimaryReport()
-        If _gridCells(225).ParagraphValues(0) <> 0 Then BuildReport2()
+        If _gridCells(225).ParagraphValues(0) <> 0 Then WriteCollinearityTable()
 
         ' Correlations are prepared once for all four tables below, and only when at least one of
         ' them is ticked.

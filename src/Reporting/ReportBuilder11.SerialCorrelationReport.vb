@@ -1,7 +1,7 @@
 Namespace Reporting
     Partial Friend NotInheritable Class ReportBuilder11
 
-        Private Sub BuildReport3()
+        Private Sub WriteSerialCorrelation()
             Dim titleFormats(), tableFormats() As Integer
             Dim titleWidths(), tableWidths() As Double
             Dim digits As Integer

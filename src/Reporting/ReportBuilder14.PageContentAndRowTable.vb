@@ -70,7 +70,7 @@ Partial Friend NotInheritable Class ReportBuilder14
 
         If _annotationItems(258).Flags(0) <> 0 Then PopulateSecondarySection()
         If _annotationItems(255).Flags(0) <> 0 Then PopulateReport()
-        If _annotationItems(256).Flags(0) <> 0 Then BuildReport2()
+        If _annotationItems(256).Flags(0) <> 0 Then WriteSerialCorrelation()
 
         If _annotationItems(217).Flags(0) <> 0 Then WriteSecondTable()
         ' Printed only when Mdl.NoInt is 0.

@@ -3,7 +3,7 @@ Imports System.Math
 Namespace Reporting
 Partial NotInheritable Class ReportBuilder14
 
-    Private Sub BuildReport2()
+    Private Sub WriteSerialCorrelation()
 
         With _panel
             NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(1164530))

@@ -52,11 +52,11 @@ Partial Friend NotInheritable Class ReportBuilder24
 		If _annotationItems(288).ParagraphValues(0) <> 0 Then BuildRegressionReport()
 		If _annotationItems(258).ParagraphValues(0) <> 0 Then FillSecondPage()
 		If _annotationItems(255).ParagraphValues(0) <> 0 Then BuildNormalityReport()
-		If _annotationItems(256).ParagraphValues(0) <> 0 Then BuildReport3()
+		If _annotationItems(256).ParagraphValues(0) <> 0 Then WriteSerialCorrelation()
 		If _annotationItems(217).ParagraphValues(0) <> 0 Then BuildSecondSection()
 		' This section is written only for models with an intercept.
 		If _annotationItems(218).ParagraphValues(0) <> 0 And _modelResults.Mdl.NoInt = 0 Then WriteSecondReportSection()
-		If _annotationItems(219).ParagraphValues(0) <> 0 Then BuildReport2()
+		If _annotationItems(219).ParagraphValues(0) <> 0 Then WriteVariableCorrelations()
 		If _annotationItems(220).ParagraphValues(0) <> 0 Then BuildFirstSection()
 		If _annotationItems(225).ParagraphValues(0) <> 0 Then BuildSections()
 		' Runs once, before any of the four sections below, and only if at least one of them is

@@ -5,7 +5,7 @@ Partial Friend NotInheritable Class ReportBuilder24
     ''' Writes the serial correlation table for lags 1 to 24, then the Durbin-Watson section, which
     ''' is skipped when the row count exceeds the limit.
     ''' </summary>
-    Private Sub BuildReport3()
+    Private Sub WriteSerialCorrelation()
 
         Dim fmth() As Integer
         Dim wmth() As Double

@@ -82,7 +82,7 @@ Namespace Reporting
 					End If
 					_rowValues(5) = ValueFormatter.FormatValue(_modelResults.Mat.Smpr2(_rowIndex), _modelResults.Fmt(2))
 					' The partial correlation is shown squared here, e.g. 0.6 prints as 0.36.
-					' BuildReport2 prints it unsquared.
+					' WriteVariableCorrelations prints it unsquared.
 					_rowValues(6) = ValueFormatter.FormatValue(_modelResults.Mat.PartialCorr(_rowIndex) ^ 2, _modelResults.Fmt(2))
 					ReportPrinter.WriteCellRow(6, _modelResults.SkipChars, _rowValues, DecimalPlaces, _header)
 					' Resetting _linesOnPage to 0 makes the next variable reprint the title and
@@ -101,7 +101,7 @@ Namespace Reporting
 		''' Writes one row per model variable with its sums of squares and its simple and partial
 		''' correlations.
 		''' </summary>
-		Private Sub BuildReport2()
+		Private Sub WriteVariableCorrelations()
 			Dim SignRange() As Integer
 			Dim Exact() As Double
 			Dim Rule As ReportTypes.RulerType
