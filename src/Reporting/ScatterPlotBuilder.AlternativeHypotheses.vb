@@ -1,7 +1,7 @@
 Namespace Reporting
   Friend NotInheritable Partial Class ScatterPlotBuilder
 
-    Private Sub BuildReport3()
+    Private Sub WriteAlternativeHypotheses()
 
       HeData.FirstSectionTitle = 1
       ReportSettings.PageLayout.OutputWidth = 8

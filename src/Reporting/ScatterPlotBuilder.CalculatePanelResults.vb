@@ -210,10 +210,10 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         ' other modes run the primary test on pair 5-6. Each section runs only when its setting is
         ' nonzero.
         If Mode = 417 Then
-            If ColumnWidth <> 0 Then ApplyLayout()
+            If ColumnWidth <> 0 Then WriteEquivalenceLimits()
             If RowHeight <> 0 Then ApplyTableLayout()
-            If LeftMargin <> 0 Then BuildLayout()
-            If TopMargin <> 0 Then BuildPageSetup()
+            If LeftMargin <> 0 Then WriteEquivalenceTStatistics()
+            If TopMargin <> 0 Then WriteEquivalenceProbabilities()
             If TitleOffset <> 0 Then
                 HypothesisTests.RunMannWhitneyTest(1, 2, Matrix, BinCounts, MannWhitneySecondary)
                 HypothesisTests.RunMannWhitneyTest(3, 4, Matrix, BinCounts, MannWhitneyCombined)
@@ -221,14 +221,14 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
             End If
             If LegendRows <> 0 Then ApplySectionLayout()
         Else
-            If LegendColumns <> 0 Then BuildReport3()
+            If LegendColumns <> 0 Then WriteAlternativeHypotheses()
             If LegendRows <> 0 Then ApplySectionLayout()
             If TitleOffset <> 0 Then
                 HypothesisTests.RunMannWhitneyTest(5, 6, Matrix, BinCounts, MannWhitneyPrimary)
                 BuildReport()
             End If
         End If
-        If Level <> 0 Then BuildReport2()
+        If Level <> 0 Then WriteNormalityTables()
 
         If RightMargin <> 0 Then BuildScatterPlot()
 
@@ -236,7 +236,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
 
         If MarkerSize <> 0 Then BuildRotatedScatterPlot()
 
-        If BottomMargin <> 0 Then BuildScatterPlot2()
+        If BottomMargin <> 0 Then BuildPairedScatterPlot()
 
         If FontSize <> 0 Then BuildProbabilityPlot()
 

@@ -4,7 +4,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
     ''' Writes two matching tables, one per fitted distribution, each with a fit row followed by
     ''' skewness, kurtosis and omnibus rows, then an optional note.
     ''' </summary>
-    Private Sub BuildReport2()
+    Private Sub WriteNormalityTables()
         HeData.FirstSectionTitle = 1
         ReportSettings.PageLayout.OutputWidth = 20
         ' Three extra width units when Chi is nonzero, for example 20 becomes 23.

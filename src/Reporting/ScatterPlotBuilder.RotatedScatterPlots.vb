@@ -13,7 +13,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
     ''' Draws the paired values as they are, X against Y, one point per row. Buckets must hold
     ''' entries 1 through _rowCount, and _factors and _columns need entries 1 and 2.
     ''' </summary>
-    Private Sub BuildScatterPlot2()
+    Private Sub BuildPairedScatterPlot()
         Dim SPInParms As ScatterPlots.SpInParmsType
         Dim plotPoints() As ScatterPlots.PlotArrayType
 

@@ -1,7 +1,7 @@
 Namespace Reporting
 Partial Friend NotInheritable Class ScatterPlotBuilder
 
-    Private Sub BuildPageSetup()
+    Private Sub WriteEquivalenceProbabilities()
 
         HeData.FirstSectionTitle = 1
         ReportSettings.PageLayout.FontSize = If(Chi <> 0, 14, 8)

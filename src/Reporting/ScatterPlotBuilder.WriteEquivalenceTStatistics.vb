@@ -4,7 +4,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
 	Private _cellValues As Object()
 #End Region
 
-	Private Sub BuildLayout()
+	Private Sub WriteEquivalenceTStatistics()
 		HeData.FirstSectionTitle = 1
 		ReportSettings.PageLayout.TitleNumBumpAtLevel = If(Chi <> 0, 18, 8)
 		HeData.TitleRuler = _rulers(1)

@@ -9,7 +9,7 @@ Namespace Reporting
 
 #Region "Reports"
 
-        Private Sub ApplyLayout()
+        Private Sub WriteEquivalenceLimits()
 
             'Load Variables
             HeData.FirstSectionTitle = 1
