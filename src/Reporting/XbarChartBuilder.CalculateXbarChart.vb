@@ -859,7 +859,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 
 		DetectRunRules()
 
-		ComputeControlLimits2()
+		ComputeSigmaMultipleLimits()
 
 
 	End Sub

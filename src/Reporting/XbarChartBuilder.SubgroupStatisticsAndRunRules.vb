@@ -48,7 +48,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 		_heType.Ptt.Line3b = ""
 	End Sub
 
-	Private Sub ComputeControlLimits2()
+	Private Sub ComputeSigmaMultipleLimits()
 		If _chartParams.PrimaryFlag + _chartParams.SecondaryFlag = 0 Then
 			Exit Sub
 		End If

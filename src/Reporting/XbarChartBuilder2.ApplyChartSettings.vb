@@ -462,7 +462,7 @@ Namespace Reporting
             If Len(ErrorMessage) > 0 Then
                 GoTo ERR2
             End If
-            BuildReport2()
+            WriteChartSections()
             _dataLabel = ""
             ' Second pass: the row selection now comes from records 8-10 and 164. Only the filter
             ' branches rerun; all other settings carry over from the first pass.
@@ -587,7 +587,7 @@ Namespace Reporting
                 GoTo ERR2
             End If
             FillSubgroupStats()
-            BuildReport2()
+            WriteChartSections()
 
             ChartPanel.WriteProcSettingsReport(1, _header)
 

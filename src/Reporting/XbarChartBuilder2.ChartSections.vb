@@ -2,7 +2,7 @@ Namespace Reporting
 
     Partial Friend NotInheritable Class XbarChartBuilder2
 
-        Private Sub BuildReport2()
+        Private Sub WriteChartSections()
 
             ' The page-break flag is cleared before anything is written, so this report always
             ' starts without a pending break.
