@@ -381,7 +381,7 @@ Namespace Reporting
 				Footer = StringTable.GetString(911410) + CStr(QcParams.CalcRows.rFirst(Layer)) + StringTable.GetString(341362) + CStr(QcParams.CalcRows.RLast(Layer))
 				If Group <> 0 Then WriteReportHeader()
 				If Frame <> 0 Then WriteSummarySection()
-				If QcParams.showCap <> 0 Then BuildNotes()
+				If QcParams.showCap <> 0 Then WriteCapabilityTables()
 				ColumnIndex = 2
 				If ColumnIndices(2) > 0 Then
 					NoteWriter.AppendText(Panel.RichTextBox_Notes, Tokens(138))

@@ -7,7 +7,7 @@ Partial Friend NotInheritable Class CapabilityCalculator
     ''' Writes the capability table, then the chi-square table of observed against expected normal
     ''' frequencies, then three accept/reject lines compared against Top.
     ''' </summary>
-    Private Sub BuildNotes()
+    Private Sub WriteCapabilityTables()
         NoteWriter.AppendText(Panel.RichTextBox_Notes, Tokens(139))
         Orientation.TitleRuler = Rulers(6)
         Call ReportPrinter.WriteTitleBlock(Orientation)
