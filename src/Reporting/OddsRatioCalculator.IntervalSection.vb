@@ -21,44 +21,44 @@ Partial Module OddsRatioCalculator
         Dim Title As String
         Select Case nClause
             Case 7 '7
-                WriteSection2(0, 1, UD, LPB, RS)
+                WriteSectionTitles(0, 1, UD, LPB, RS)
                 Title = StringTable.GetString(730975)
                 WriteLimitRange(Title, UD.Ch2Lev, UD.P2MessFoot, UD.P2Mess, UD.NumberFormat, nFoot, RS)
             Case 6 '6
-                ' Cases 2 to 10 all pass 0 and 1 to WriteSection2. What differs between them is
+                ' Cases 2 to 10 all pass 0 and 1 to WriteSectionTitles. What differs between them is
                 ' the title and the ConLimType handed to WriteLimitRange.
-                WriteSection2(0, 1, UD, LPB, RS)
+                WriteSectionTitles(0, 1, UD, LPB, RS)
                 Title = StringTable.GetString(1197407)
                 WriteLimitRange(Title, UD.RR, UD.P2MessFoot, UD.P2Mess, UD.NumberFormat, nFoot, RS)
             Case 1 ' 1
-                WriteSection2(0, 0, UD, LPB, RS)
+                WriteSectionTitles(0, 0, UD, LPB, RS)
                 Title = StringTable.GetString(617153)
                 WriteLimitRange(Title, UD.MD, UD.P2MessFoot, UD.P2Mess, UD.NumberFormat, nFoot, RS)
             Case 2 '2
-                WriteSection2(0, 1, UD, LPB, RS)
+                WriteSectionTitles(0, 1, UD, LPB, RS)
                 Title = StringTable.GetString(1205275)
                 WriteLimitRange(Title, UD.Rate1, UD.P2MessFoot, UD.P2Mess, UD.NumberFormat, nFoot, RS)
             Case 3 '3
-                WriteSection2(0, 1, UD, LPB, RS)
+                WriteSectionTitles(0, 1, UD, LPB, RS)
                 Title = StringTable.GetString(1205310)
                 WriteLimitRange(Title, UD.Rate2, UD.P2MessFoot, UD.P2Mess, UD.NumberFormat, nFoot, RS)
             Case 4 '4
-                WriteSection2(0, 1, UD, LPB, RS)
+                WriteSectionTitles(0, 1, UD, LPB, RS)
                 Title = StringTable.GetString(1205345)
                 WriteLimitRange(Title, UD.DR, UD.P2MessFoot, UD.P2Mess, UD.NumberFormat, nFoot, RS)
             Case 5 '5
-                WriteSection2(0, 1, UD, LPB, RS)
+                WriteSectionTitles(0, 1, UD, LPB, RS)
                 Title = StringTable.GetString(731232)
                 WriteLimitRange(Title, UD.RRate, UD.P2MessFoot, UD.P2Mess, UD.NumberFormat, nFoot, RS)
             Case 8 '8
-                WriteSection2(0, 1, UD, LPB, RS)
+                WriteSectionTitles(0, 1, UD, LPB, RS)
                 Title = StringTable.GetString(731261)
                 WriteLimitRange(Title, UD.IntRateDiff.CI, UD.P2MessFoot, UD.P2Mess, UD.NumberFormat, nFoot, RS)
                 ' The extra header goes after the interval row, not before it. Case 67 makes the
                 ' same call, and cases 9 and 68 use WriteSecondMaxNHeader in the same position.
                 WriteMaxNHeader(UD, RS)
             Case 9
-                WriteSection2(0, 1, UD, LPB, RS)
+                WriteSectionTitles(0, 1, UD, LPB, RS)
                 Title = StringTable.GetString(1205380)
                 WriteLimitRange(Title, UD.OddsRatio.CI, UD.P2MessFoot, UD.P2Mess, UD.NumberFormat, nFoot, RS)
                 WriteSecondMaxNHeader(UD, RS)
@@ -73,15 +73,15 @@ Partial Module OddsRatioCalculator
                     TLT.SE = LPB.P2B.D.S
                     TLT.Lower = LPB.P2B.D.LCL(1)
                     TLT.Upper = LPB.P2B.D.UCL(1)
-                    WriteSection2(0, 1, UD, LPB, RS)
+                    WriteSectionTitles(0, 1, UD, LPB, RS)
                     Title = StringTable.GetString(731309)
                     ' Cases 61 to 79 also pass UD.ValueMess, through WriteLimitRangeWithUnits. The
-                    ' first WriteSection2 argument is 1 for cases 61 to 69 and 2 for cases 70 to
+                    ' first WriteSectionTitles argument is 1 for cases 61 to 69 and 2 for cases 70 to
                     ' 79, against 0 for cases 1 to 10.
                     WriteLimitRange(Title, TLT, UD.P2MessFoot, UD.P2Mess, UD.NumberFormat, nFoot, RS)
                 End If
             Case 61 '61
-                WriteSection2(1, 1, UD, LPB, RS)
+                WriteSectionTitles(1, 1, UD, LPB, RS)
                 ' This title string is shared with cases 3 and 70. The field passed, not the
                 ' title, decides which interval is written.
                 Title = StringTable.GetString(1205310)
@@ -90,27 +90,27 @@ Partial Module OddsRatioCalculator
                 WriteLimitRangeWithUnits(Title, UD.med1, UD.P2MessFoot, UD.P2Mess, UD.NumberFormat, _
                                          UD.ValueMess, nFoot, RS)
             Case 62 '62
-                WriteSection2(1, 1, UD, LPB, RS)
+                WriteSectionTitles(1, 1, UD, LPB, RS)
                 Title = StringTable.GetString(1205345)
                 WriteLimitRangeWithUnits(Title, UD.med2, UD.P2MessFoot, UD.P2Mess, UD.NumberFormat, _
                                          UD.ValueMess, nFoot, RS)
             Case 63 '63
-                WriteSection2(1, 1, UD, LPB, RS)
+                WriteSectionTitles(1, 1, UD, LPB, RS)
                 Title = StringTable.GetString(731232)
                 WriteLimitRangeWithUnits(Title, UD.MedDiff, UD.P2MessFoot, UD.P2Mess, UD.NumberFormat, _
                                          UD.ValueMess, nFoot, RS)
             Case 64 '64
-                WriteSection2(1, 1, UD, LPB, RS)
+                WriteSectionTitles(1, 1, UD, LPB, RS)
                 Title = StringTable.GetString(732862)
                 WriteLimitRangeWithUnits(Title, UD.GVR, UD.P2MessFoot, UD.P2Mess, UD.NumberFormat, _
                                          UD.ValueMess, nFoot, RS)
             Case 65
-                WriteSection2(1, 1, UD, LPB, RS)
+                WriteSectionTitles(1, 1, UD, LPB, RS)
                 Title = StringTable.GetString(1205413)
                 WriteLimitRangeWithUnits(Title, UD.MedSRankedDiff, UD.P2MessFoot, UD.P2Mess, UD.NumberFormat, _
                                          UD.ValueMess, nFoot, RS)
             Case 66
-                WriteSection2(1, 1, UD, LPB, RS)
+                WriteSectionTitles(1, 1, UD, LPB, RS)
                 ' Both limits have to be exactly zero to take this branch. The limits then become
                 ' -1.7E+308, the value case 69 uses, while the point estimate still comes from
                 ' P2T. The test reads NonParGeoMeanRatio, but the numbers written in either branch
@@ -130,19 +130,19 @@ Partial Module OddsRatioCalculator
                 WriteLimitRangeWithUnits(Title, TLT, UD.P2MessFoot, UD.P2Mess, UD.NumberFormat, _
                                          UD.ValueMess, nFoot, RS)
             Case 67 '67
-                WriteSection2(1, 1, UD, LPB, RS)
+                WriteSectionTitles(1, 1, UD, LPB, RS)
                 Title = StringTable.GetString(731261)
                 WriteLimitRangeWithUnits(Title, UD.meanRank1.CI, UD.P2MessFoot, UD.P2Mess, UD.NumberFormat, _
                                          UD.ValueMess, nFoot, RS)
                 WriteMaxNHeader(UD, RS)
             Case 68 '68
-                WriteSection2(1, 1, UD, LPB, RS)
+                WriteSectionTitles(1, 1, UD, LPB, RS)
                 Title = StringTable.GetString(1205380)
                 WriteLimitRangeWithUnits(Title, UD.RankDiff.CI, UD.P2MessFoot, UD.P2Mess, UD.NumberFormat, _
                                          UD.ValueMess, nFoot, RS)
                 WriteSecondMaxNHeader(UD, RS)
             Case 69
-                WriteSection2(1, 1, UD, LPB, RS)
+                WriteSectionTitles(1, 1, UD, LPB, RS)
                 ' The heading above is written whether or not bootstrap is active. Only the result
                 ' row depends on LPB.Active. Case 79 follows the same order.
                 If LPB.Active <> 0 Then
@@ -165,17 +165,17 @@ Partial Module OddsRatioCalculator
                                              UD.ValueMess, nFoot, RS)
                 End If
             Case 70 '70
-                WriteSection2(2, 1, UD, LPB, RS)
+                WriteSectionTitles(2, 1, UD, LPB, RS)
                 Title = StringTable.GetString(1205310)
                 WriteLimitRangeWithUnits(Title, UD.Slope1, UD.P2MessFoot, UD.P2Mess, UD.NumberFormat, _
                                          UD.ValueMess, nFoot, RS)
             Case 71 '71
-                WriteSection2(2, 1, UD, LPB, RS)
+                WriteSectionTitles(2, 1, UD, LPB, RS)
                 Title = StringTable.GetString(1205345)
                 WriteLimitRangeWithUnits(Title, UD.Slope2, UD.P2MessFoot, UD.P2Mess, UD.NumberFormat, _
                                          UD.ValueMess, nFoot, RS)
             Case 72 '72
-                WriteSection2(2, 1, UD, LPB, RS)
+                WriteSectionTitles(2, 1, UD, LPB, RS)
                 ' UD has no ready ConLimType for the slope ratio, so one is put together from
                 ' three separate P2T fields. Case 66 does the same for the geometric mean ratio.
                 TLT.Value = UD.P2T.SlopeRatio
@@ -185,37 +185,37 @@ Partial Module OddsRatioCalculator
                 WriteLimitRangeWithUnits(Title, TLT, UD.P2MessFoot, UD.P2Mess, UD.NumberFormat, _
                                          UD.ValueMess, nFoot, RS)
             Case 73 '73
-                WriteSection2(2, 1, UD, LPB, RS)
+                WriteSectionTitles(2, 1, UD, LPB, RS)
                 Title = StringTable.GetString(733757)
                 WriteLimitRangeWithUnits(Title, UD.P2T.EQIIatXVal, UD.P2MessFoot, UD.P2Mess, UD.NumberFormat, _
                                          UD.ValueMess, nFoot, RS)
             Case 74 '74
-                WriteSection2(2, 1, UD, LPB, RS)
+                WriteSectionTitles(2, 1, UD, LPB, RS)
                 Title = StringTable.GetString(733780)
                 WriteLimitRangeWithUnits(Title, UD.P2T.EQIIIatXVal, UD.P2MessFoot, UD.P2Mess, UD.NumberFormat, _
                                          UD.ValueMess, nFoot, RS)
             Case 75 '75
-                WriteSection2(2, 1, UD, LPB, RS)
+                WriteSectionTitles(2, 1, UD, LPB, RS)
                 Title = StringTable.GetString(731595)
                 WriteLimitRangeWithUnits(Title, UD.P2T.meanXVal, UD.P2MessFoot, UD.P2Mess, UD.NumberFormat, _
                                          UD.ValueMess, nFoot, RS)
             Case 76 '76
-                WriteSection2(2, 1, UD, LPB, RS)
+                WriteSectionTitles(2, 1, UD, LPB, RS)
                 Title = StringTable.GetString(617065)
                 WriteLimitRangeWithUnits(Title, UD.P2T.meanYVal, UD.P2MessFoot, UD.P2Mess, UD.NumberFormat, _
                                          UD.ValueMess, nFoot, RS)
             Case 77 '77
-                WriteSection2(2, 1, UD, LPB, RS)
+                WriteSectionTitles(2, 1, UD, LPB, RS)
                 Title = StringTable.GetString(733828)
                 WriteLimitRangeWithUnits(Title, UD.P2T.varianceX, UD.P2MessFoot, UD.P2Mess, UD.NumberFormat, _
                                          UD.ValueMess, nFoot, RS)
             Case 78 '78
-                WriteSection2(2, 1, UD, LPB, RS)
+                WriteSectionTitles(2, 1, UD, LPB, RS)
                 Title = StringTable.GetString(733853)
                 WriteLimitRangeWithUnits(Title, UD.P2T.varianceY, UD.P2MessFoot, UD.P2Mess, UD.NumberFormat, _
                                          UD.ValueMess, nFoot, RS)
             Case 79 '79
-                WriteSection2(2, 1, UD, LPB, RS)
+                WriteSectionTitles(2, 1, UD, LPB, RS)
                 If LPB.Active <> 0 Then
                     ' There is no containment test here, unlike case 69. The exponentiated value
                     ' and limits are written even when the value falls outside them.

@@ -6,7 +6,7 @@ Partial Module OddsRatioCalculator
     ''' flag in options stops repeat calls for the same section, and a sectionType other than 0, 1
     ''' or 2 prints nothing.
     ''' </summary>
-    Sub WriteSection2(ByVal sectionType As Integer, ByVal index As Integer, ByRef options As CategoryModels.ReportOptions, ByRef boot As BootSettings.BootType, ByRef report As ReportTypes.HeType)
+    Sub WriteSectionTitles(ByVal sectionType As Integer, ByVal index As Integer, ByRef options As CategoryModels.ReportOptions, ByRef boot As BootSettings.BootType, ByRef report As ReportTypes.HeType)
         Dim printHeader As Integer = 0
         Dim rowLabel As String
         Dim valueLabel As String

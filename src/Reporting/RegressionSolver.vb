@@ -694,29 +694,29 @@ Module RegressionSolver
     ''' the fit (CorrEv(1 To NAX), CorrEvC(position, eigenvalue)) and of their scaled raw cross
     ''' products with the intercept (AxxEv(1 To NAX1), AxxEvC; position NAX1 the intercept).
     ''' </summary>
-    Sub CalcAltN4(ByRef mr As BootSettings.MRType)
+    Sub ComputeCollinearityEigen(ByRef mr As BootSettings.MRType)
         Eigen(mr, mr.Mat.Corr, mr.NAX, mr.Mat.CorrEv, mr.Mat.CorrEvC)
         Eigen(mr, mr.Mat.Axx, mr.NAX1, mr.Mat.AxxEv, mr.Mat.AxxEvC)
     End Sub
 
     Sub PrepareMatrices(ByRef mr As BootSettings.MRType)
-        CalcAltN4(mr)
+        ComputeCollinearityEigen(mr)
     End Sub
 
     Sub PrepareCorrelations(ByRef mr As BootSettings.MRType)
-        CalcAltN4(mr)
+        ComputeCollinearityEigen(mr)
     End Sub
 
     Sub PrepareResidualPlots(ByRef mr As BootSettings.MRType)
-        CalcAltN4(mr)
+        ComputeCollinearityEigen(mr)
     End Sub
 
     Sub AdjustVariables(ByRef mr As BootSettings.MRType)
-        CalcAltN4(mr)
+        ComputeCollinearityEigen(mr)
     End Sub
 
     Sub ComputeSectionMeasures(ByRef mr As BootSettings.MRType)
-        CalcAltN4(mr)
+        ComputeCollinearityEigen(mr)
     End Sub
 
 End Module

@@ -108,12 +108,12 @@ Partial Friend NotInheritable Class ReportBuilder6
 
 		If _dataBlocks(225).Values(0) <> 0 Then WriteSummaryPage()
 
-		' CalcAltN4 runs once, only when at least one of the four sections below is requested, and
+		' ComputeCollinearityEigen runs once, only when at least one of the four sections below is requested, and
 		' before any of them.
 		If _dataBlocks(226).Values(0) <> 0 Or _dataBlocks(227).Values(0) <> 0 _
 				 Or _dataBlocks(228).Values(0) <> 0 Or _dataBlocks(229).Values(0) <> 0 Then
 			'** Iteration Checks
-			RegressionSolver.CalcAltN4(_regressionModel)
+			RegressionSolver.ComputeCollinearityEigen(_regressionModel)
 		End If
 
 		' _analysisMode is set before each call because BuildMatrixSection and BuildSummaryPage
