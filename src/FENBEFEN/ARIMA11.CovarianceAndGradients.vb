@@ -42,7 +42,7 @@ Partial Public NotInheritable Class ARIMA11
 
         ' Compute theta`*(theta`*(phi`I(T))^(-1))
 
-        Reporting.ProgressReporter.DoEvents2()
+        Reporting.ProgressReporter.DoEvents()
         ' Each step undoes the scaling on both sides: with one parameter, Covariance 4, Projection
         ' 2 and Damping 0, the scale is 2, the scaled projection 1, the inverse 1, and the step is
         ' 1/2 = 0.5, which equals Projection/Covariance.
@@ -101,7 +101,7 @@ Partial Public NotInheritable Class ARIMA11
                 SeasonalOrder, LagOffset, FitStart, StateSize, LagCount, ArOrder, SeasonalArOrder, MaOrder, SeasonalMaOrder, _
                 Criterion)
 
-            Reporting.ProgressReporter.DoEvents2()
+            Reporting.ProgressReporter.DoEvents()
 
             Select Case CodeGroup
                 Case 1

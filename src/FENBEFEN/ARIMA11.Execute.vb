@@ -91,7 +91,7 @@ Partial Public NotInheritable Class ARIMA11
             ModelLabel2 &= Reporting.StringTable.GetString(907898)
         End If
 
-        Reporting.ProgressReporter.DoEvents2()
+        Reporting.ProgressReporter.DoEvents()
 
         NonSeasonalArOrder = Reporting.SpecParser.ReadFirstValue(0, DataRows(74).ParagraphValues(0))
         NonSeasonalDiffOrder = Reporting.SpecParser.ReadFirstValue(0, DataRows(75).ParagraphValues(0))
@@ -100,7 +100,7 @@ Partial Public NotInheritable Class ARIMA11
         ' TotalOrder is the count later passed to ReserveSectionSlots.
         TotalOrder = NonSeasonalArOrder + NonSeasonalDiffOrder + NonSeasonalMaOrder + SeasonalDiffOrder
 
-        Reporting.ProgressReporter.DoEvents2()
+        Reporting.ProgressReporter.DoEvents()
 
         ' ModelValues is used from index 1, matching Factors(1) as the dependent variable. If
         ' VariableCount is 0, the assignment below is out of range and goes to L1.
@@ -140,14 +140,14 @@ Partial Public NotInheritable Class ARIMA11
         ConfigureRulers()
         SetTitleFields()
 
-        Reporting.ProgressReporter.DoEvents2()
+        Reporting.ProgressReporter.DoEvents()
         InitializeSeries()
         ' Each step reports failure by leaving a nonempty ErrorMessage. Execute then skips all
         ' later sections and shows the text through L2.
         If Len(ErrorMessage) > 0 Then GoTo L2
 
         'Is the series long enough?
-        Reporting.ProgressReporter.DoEvents2()
+        Reporting.ProgressReporter.DoEvents()
         ' The series must have at least 5 values. This is checked only after InitializeSeries has
         ' run without error.
         If DataLength < 5 Then
@@ -156,50 +156,50 @@ Partial Public NotInheritable Class ARIMA11
         End If
 
         EstimateTrend()
-        Reporting.ProgressReporter.DoEvents2()
+        Reporting.ProgressReporter.DoEvents()
         RestoreSeries()
-        Reporting.ProgressReporter.DoEvents2()
+        Reporting.ProgressReporter.DoEvents()
         DifferenceSeries()
         If Len(ErrorMessage) > 0 Then GoTo L2
 
-        Reporting.ProgressReporter.DoEvents2()
+        Reporting.ProgressReporter.DoEvents()
         InitializeModel()
         If Len(ErrorMessage) > 0 Then GoTo L2
 
-        Reporting.ProgressReporter.DoEvents2()
+        Reporting.ProgressReporter.DoEvents()
         If CalendarFlag = 1 Then
             WriteResultsTable2()
         End If
         WriteSummary()
-        Reporting.ProgressReporter.DoEvents2()
+        Reporting.ProgressReporter.DoEvents()
         WriteComparisonTable()
-        Reporting.ProgressReporter.DoEvents2()
+        Reporting.ProgressReporter.DoEvents()
         If ExogenousFlag = 1 Then
             BuildMatrixTable()
         End If
 
-        Reporting.ProgressReporter.DoEvents2()
+        Reporting.ProgressReporter.DoEvents()
         EstimateModel()
         If Len(ErrorMessage) > 0 Then GoTo L2
 
-        Reporting.ProgressReporter.DoEvents2()
+        Reporting.ProgressReporter.DoEvents()
         ComputeAutocorrelation()
-        Reporting.ProgressReporter.DoEvents2()
+        Reporting.ProgressReporter.DoEvents()
         ApplyDifferencing()
-        Reporting.ProgressReporter.DoEvents2()
+        Reporting.ProgressReporter.DoEvents()
         ' Flags tested with <> 0 accept any nonzero value. CalendarFlag and ExogenousFlag above
         ' require exactly 1.
         If ShowExtended <> 0 Then
             WriteResultsTable()
         End If
 
-        Reporting.ProgressReporter.DoEvents2()
+        Reporting.ProgressReporter.DoEvents()
         If ForecastFlag <> 0 Then
             RenderResidualPlot()
             If Len(ErrorMessage) > 0 Then GoTo L2
         End If
 
-        Reporting.ProgressReporter.DoEvents2()
+        Reporting.ProgressReporter.DoEvents()
         WriteSectionOne()
         If OutlierFlag <> 0 Then
             WriteForecastTable()
@@ -207,15 +207,15 @@ Partial Public NotInheritable Class ARIMA11
         If InterventionFlag <> 0 Then
             RenderSeriesPlot()
             If Len(ErrorMessage) > 0 Then GoTo L2
-            Reporting.ProgressReporter.DoEvents2()
+            Reporting.ProgressReporter.DoEvents()
             WriteSectionTwo()
-            Reporting.ProgressReporter.DoEvents2()
+            Reporting.ProgressReporter.DoEvents()
         End If
         If SeasonalFlag <> 0 Then
             WriteResidualTable()
         End If
 
-        Reporting.ProgressReporter.DoEvents2()
+        Reporting.ProgressReporter.DoEvents()
         ' The storage columns of cells 74 to 77: the fitted values and forecasts, their lower and
         ' upper limits, and the residuals.
         Reporting.SeriesSteps.StoreColumn(DataRows(74).ParagraphValues(0), BaseLabel & "_Forecast", Forecasts, 1, TotalLength)

@@ -74,7 +74,7 @@ Partial Public NotInheritable Class ARIMA11
 		MaCoefficients = New Double(StateSize) {}
 		LagOffset = LagCount + 1
 		For _maxIterations = 1 To FitStart
-			If _maxIterations Mod 100 = 0 Then ProgressReporter.DoEvents2()
+			If _maxIterations Mod 100 = 0 Then ProgressReporter.DoEvents()
 			Position = _maxIterations + LagOffset
 			' The copy is used whenever a mean or drift is fitted. That part is added back to the
 			' forecasts after the recursion.
@@ -115,7 +115,7 @@ Partial Public NotInheritable Class ARIMA11
 			Next
 		Next
 
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		If HasDriftTerm = 1 Then
 			For Position = 1 To TotalLength
 				Forecasts(Position) = Forecasts(Position) + DriftValue + DriftSlope * TimeIndex(Position)
@@ -135,7 +135,7 @@ Partial Public NotInheritable Class ARIMA11
 		For Position = 1 To forecastLength
 			VarianceSeries(Position) = VarianceSeries(Position - 1) + Sigma2 * MaTerms(Position - 1) * MaTerms(Position - 1)
 		Next
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		For Position = 1 To forecastLength
 			VarianceSeries(Position) = Math.Sqrt(VarianceSeries(Position))
 		Next
@@ -173,7 +173,7 @@ Partial Public NotInheritable Class ARIMA11
 			End If
 		Next
 
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		' A SampleSize of zero leaves the mean at 0.
 		If SampleSize > 0 Then
 			MeanResidual /= SampleSize

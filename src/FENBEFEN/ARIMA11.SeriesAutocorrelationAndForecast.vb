@@ -46,7 +46,7 @@ Partial Public NotInheritable Class ARIMA11
 
         'Replace missing valued with average of closet 2, or carry the last one forward.
         MissingFlag = 0
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
         If HasMissingValue = 1 Then
 
             ' 1 to 3 for the averaged, carried forward and dropped values, which the report notes.
@@ -135,7 +135,7 @@ Partial Public NotInheritable Class ARIMA11
         Next SectionOneIndex
 
         DataLength = SampleSize
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
 
         ' Fewer than 5 points stops here with an error message, leaving SeriesCopy unset.
         If DataLength < 5 Then
@@ -186,7 +186,7 @@ Partial Public NotInheritable Class ARIMA11
             'Equation 5.15 Box Jenkins pdf page 67 (34 in book)
             For Index = 1 To RowCount
                 ScaleMin = 0.0#
-                If Index Mod 5 = 0 Then ProgressReporter.DoEvents2()
+                If Index Mod 5 = 0 Then ProgressReporter.DoEvents()
                 For SectionOneIndex = 1 To SampleSize - Index
                     ScaleMin = ScaleMin + (Residuals(SectionOneIndex) - MeanResidual) * (Residuals(SectionOneIndex + Index) - MeanResidual)
                 Next SectionOneIndex
@@ -199,7 +199,7 @@ Partial Public NotInheritable Class ARIMA11
             ScaleMax = ScaleRatio * (ScaleRatio + 2.0#)
 
             For Index = 1 To RowCount
-                If Index Mod 5 = 0 Then ProgressReporter.DoEvents2()
+                If Index Mod 5 = 0 Then ProgressReporter.DoEvents()
                 ' Ljung-Box term n(n + 2) r(k)^2 / (n - k).
                 _seriesValueTwo = ResidualValues(Index) * ScaleMax * ResidualValues(Index) / (ScaleRatio - Index)
                 ' Adding each lag's term to every later slot makes _upperBoundValues(m) the

@@ -16,7 +16,7 @@ Partial Public NotInheritable Class ARIMA11
 			_criterionValue = _criterionValue + _pValueTwo
 			_standardErrorTwo = _standardErrorTwo + _standardErrorOne
 		Next SectionOneIndex
-		Reporting.ProgressReporter.DoEvents2()
+		Reporting.ProgressReporter.DoEvents()
 		' ConstantTerm is the series mean, and _criterionValue becomes the mean time index.
 		ConstantTerm = _standardErrorTwo / DataLength
 		_criterionValue = _criterionValue / DataLength
@@ -69,7 +69,7 @@ Partial Public NotInheritable Class ARIMA11
 			ApplyLagDifference()
 			If Len(ErrorMessage) > 0 Then Exit Sub
 		Next _startIndex
-		Reporting.ProgressReporter.DoEvents2()
+		Reporting.ProgressReporter.DoEvents()
 
 		_endIndex = SeasonalOrder
 		For _startIndex = 1 To SeasonalDifferencing
@@ -153,7 +153,7 @@ Partial Public NotInheritable Class ARIMA11
 			Position = _maxIterations + LagOffset
 			WorkSeries(Position) = SeriesCopy(_maxIterations)
 		Next _maxIterations
-		Reporting.ProgressReporter.DoEvents2()
+		Reporting.ProgressReporter.DoEvents()
 
 		'POPULATE POSSIBLE COEFFICIENTS INTO NAME VECTOR
 		'         AR(1),AR(2),...,AR(P),  SAR(1)M,SAR(2)M,...SAR(PS)M,
@@ -170,28 +170,28 @@ Partial Public NotInheritable Class ARIMA11
 			PeriodCodes(_fitStatus) = 1000 + Position
 			_parameterNames(_fitStatus) = Reporting.StringTable.GetString(908282) + CStr(Position) + Reporting.StringTable.GetString(36888)
 		Next Position
-		Reporting.ProgressReporter.DoEvents2()
+		Reporting.ProgressReporter.DoEvents()
 
 		For Position = 1 To MaOrder
 			_fitStatus = _fitStatus + 1
 			PeriodCodes(_fitStatus) = 2000 + Position
 			_parameterNames(_fitStatus) = Reporting.StringTable.GetString(908289) + CStr(Position) + Reporting.StringTable.GetString(36888)
 		Next Position
-		Reporting.ProgressReporter.DoEvents2()
+		Reporting.ProgressReporter.DoEvents()
 
 		For Position = 1 To SeasonalArOrder
 			_fitStatus = _fitStatus + 1
 			PeriodCodes(_fitStatus) = 3000 + Position
 			_parameterNames(_fitStatus) = Reporting.StringTable.GetString(908298) + CStr(Position) + Reporting.StringTable.GetString(36888)
 		Next Position
-		Reporting.ProgressReporter.DoEvents2()
+		Reporting.ProgressReporter.DoEvents()
 
 		For Position = 1 To SeasonalMaOrder
 			_fitStatus = _fitStatus + 1
 			PeriodCodes(_fitStatus) = 4000 + Position
 			_parameterNames(_fitStatus) = Reporting.StringTable.GetString(908305) + CStr(Position) + Reporting.StringTable.GetString(36888)
 		Next Position
-		Reporting.ProgressReporter.DoEvents2()
+		Reporting.ProgressReporter.DoEvents()
 
 		CurrentCombination = 0
 		StepSize = 0.01
@@ -226,7 +226,7 @@ Partial Public NotInheritable Class ARIMA11
 		_yAxisTitle = ""
         Do 'WHILE (true)
             '    TAKE EDGE OUT OF SINGULAR MATRICES
-            Reporting.ProgressReporter.DoEvents2()
+            Reporting.ProgressReporter.DoEvents()
             ComputeGradients()
             '    SEE IF IT IS TIME TO QUIT
             If Len(ErrorMessage) > 0 Then
@@ -284,7 +284,7 @@ L487:
 
         ' Threshold is in parentheses, so it is passed by value and the call cannot change it.
         Reporting.MatrixPrinter.InvertMatrixInPlace(Covariance, ParamCount, Determinant, (Threshold))
-        Reporting.ProgressReporter.DoEvents2()
+        Reporting.ProgressReporter.DoEvents()
 
         ReDim StdErrors(ParamCount)
 

@@ -217,7 +217,7 @@ Namespace FENBEFEN
                 ' Every 1000 rows, messages are pumped and progress is posted so the window stays
                 ' responsive on large sheets.
                 If Row Mod 1000 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(AnalysisPanel.RichTextBox_Notes, StringTable.GetString(570922) & Row)
                 End If
                 If FilterEngine.IsRowAllowed(Row) Then

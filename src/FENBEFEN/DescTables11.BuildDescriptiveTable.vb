@@ -41,7 +41,7 @@ Partial Public NotInheritable Class DescTables11
             On Error GoTo PROC_ERR
 
             ValueTools.LoadHeaders(CommandNumber, Headers)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             BreakParms(1).VariableNames = CInt(Records(30).ParagraphValues(0))
             BreakParms(1).ValueLabels = CInt(Records(31).ParagraphValues(0))
             StartCol = CInt(Records(61).ParagraphValues(0))
@@ -214,7 +214,7 @@ Partial Public NotInheritable Class DescTables11
                 End Select
             End If
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' This is taken after BreakParms(1) is fully loaded, so the second set starts from the
             ' same settings before the column cases change it.
             BreakParms(2) = CType(BreakParms(1).Clone(), ReportTypes.BreakParmType)
@@ -316,7 +316,7 @@ Partial Public NotInheritable Class DescTables11
 
             BreakParms(1).NumVars = BreakParms(1).NumYVars + BreakParms(1).NumBreakVars
             BreakParms(2).NumVars = BreakParms(2).NumYVars + BreakParms(2).NumBreakVars
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' The width is the break count plus 6. For example, 3 breaks give 9.
             ReportSettings.PageLayout.OutputWidth = BreakParms(1).NumBreaks + 6
 
@@ -356,7 +356,7 @@ Partial Public NotInheritable Class DescTables11
                 End If
             Next breakIndex
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             Panel.WriteProcSettingsReport(1, HeData)
 
 ' Both a normal finish and PROC_ERR end here, so the page display is refreshed and the cursor is

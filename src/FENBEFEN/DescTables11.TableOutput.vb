@@ -48,7 +48,7 @@ Partial Public NotInheritable Class DescTables11
                 ' Every 1000 items, pending UI messages are processed and the notes pane shows the
                 ' current item number.
                 If (G Mod 1000) = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(G))
                 End If
                 If ItemIds(G) = TypeBreak Then

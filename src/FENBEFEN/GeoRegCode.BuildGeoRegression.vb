@@ -288,7 +288,7 @@ Partial Public NotInheritable Class GeoRegCode
         End If
 
 
-        Reporting.ProgressReporter.DoEvents2()
+        Reporting.ProgressReporter.DoEvents()
 
         Call Reporting.ReportPrinter.ResetDocument(Report)
 
@@ -304,7 +304,7 @@ Partial Public NotInheritable Class GeoRegCode
 
         InitializeRulers()
 
-        Reporting.ProgressReporter.DoEvents2()
+        Reporting.ProgressReporter.DoEvents()
 
         Reporting.NoteWriter.AppendText(_panelForm.RichTextBox_Notes, "")
 
@@ -429,7 +429,7 @@ Partial Public NotInheritable Class GeoRegCode
                 ' With an intercept, subset 1 is skipped, so plots start at subset 2.
                 If (GeoRegSum.Model.Intercept <> 0) And (w = 1) Then GoTo Combine5
 
-                Reporting.ProgressReporter.DoEvents2()
+                Reporting.ProgressReporter.DoEvents()
                 SR = w - GeoRegSum.Model.Intercept
                 BuildScatterPlot(GeoRegSum, SubModel, w, 6, 178, 179, 14)
 
@@ -456,7 +456,7 @@ Combine5:
                 ' With an intercept, step 1 is skipped, as in the subset plots.
                 If (GeoRegSum.Model.Intercept <> 0) And (w = 1) Then GoTo Combine1
 
-                Reporting.ProgressReporter.DoEvents2()
+                Reporting.ProgressReporter.DoEvents()
                 SR = w - GeoRegSum.Model.Intercept
                 BuildScatterPlot(GeoRegSum, SubModel, w, 5, 255, 256, 14)
 

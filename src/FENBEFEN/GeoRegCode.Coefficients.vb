@@ -37,7 +37,7 @@ Partial Public NotInheritable Class GeoRegCode
                 ' empty.
                 Report.TitleRuler = Rulers(1)
 505:            Reporting.ReportPrinter.WriteTitleBlock(Report)
-506:            Reporting.ProgressReporter.DoEvents2()
+506:            Reporting.ProgressReporter.DoEvents()
 509:            Reporting.ReportPrinter.ApplyTabStops(Rulers(1), Report)
 
 510:            Reporting.ReportPrinter.ApplyFormatting(Report, 1, 1)
@@ -134,7 +134,7 @@ Private Sub WriteLikelihoodSection(ByRef Rs As GeoRegSumType, ByRef Md As GeoSub
 
 100: Report.TitleRuler = Rulers(1)
     Reporting.ReportPrinter.WriteTitleBlock(Report)
-    Reporting.ProgressReporter.DoEvents2()
+    Reporting.ProgressReporter.DoEvents()
 200: Reporting.ReportPrinter.ApplyTabStops(Rulers(1), Report)
 300: Reporting.ReportPrinter.ApplyFormatting(Report, 1, 1)
 310: Report.FirstSectionTitle = 1

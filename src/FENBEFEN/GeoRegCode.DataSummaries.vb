@@ -61,7 +61,7 @@ Partial Public NotInheritable Class GeoRegCode
         For CurRow = 1 To _iterationLimit
             ' Every 20 rows the UI gets a chance to process events and a progress note is written.
             If CurRow Mod 20 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(920181) & CStr(CurRow))
             End If
 
@@ -193,7 +193,7 @@ Partial Public NotInheritable Class GeoRegCode
             End If
         Next CurRow
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ' Every included row has Gamma > 0 and Weight > 0, so passing this check also keeps SumT
         ' positive for the division below.

@@ -134,7 +134,7 @@ Partial Public NotInheritable Class GeoRegCode
             If LineCount = 0 Then
                 Report.TitleRuler = Rulers(1)
                 ReportPrinter.WriteTitleBlock(Report)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 ReportPrinter.ApplyTabStops(Rulers(1), Report)
                 ReportPrinter.ApplyFormatting(Report, 1, 1)
                 ReportPrinter.WriteTitle2(StringTable.GetString(867185), 0, Report)

@@ -71,7 +71,7 @@ Partial Public NotInheritable Class GeoRegCode
                 grl.Beta(Col) = grl.BetaNew(Col)
             Next Col
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ICheck = 0
 

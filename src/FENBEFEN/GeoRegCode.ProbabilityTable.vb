@@ -49,10 +49,10 @@ Partial Public NotInheritable Class GeoRegCode
         Dim RowNumber As Integer
         For RowNumber = 1 To TempB.NumRows.Total
             ' Every tenth row lets the UI process pending messages during long tables.
-            If (RowNumber Mod 10) = 0 Then ProgressReporter.DoEvents2()
+            If (RowNumber Mod 10) = 0 Then ProgressReporter.DoEvents()
             If (LineCount = 0) Then
                 Report.TitleRuler = Rulers(9)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 ReportPrinter.WriteTitleBlock(Report)
                 ReportPrinter.ApplyTabStops(Rulers(9), Report)
                 ReportPrinter.ApplyFormatting(Report, 1, 1)
@@ -206,10 +206,10 @@ Partial Public NotInheritable Class GeoRegCode
         Report.FirstSectionTitle = 1
         Dim RowNumber As Integer
         For RowNumber = 1 To TempB.NumRows.Total
-            If (RowNumber Mod 10) = 0 Then ProgressReporter.DoEvents2()
+            If (RowNumber Mod 10) = 0 Then ProgressReporter.DoEvents()
             If (LineCount = 0) Then
                 Report.TitleRuler = Rulers(9)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 ReportPrinter.WriteTitleBlock(Report)
                 ReportPrinter.ApplyTabStops(Rulers(9), Report)
                 ReportPrinter.ApplyFormatting(Report, 1, 1)

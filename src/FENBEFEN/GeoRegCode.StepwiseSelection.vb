@@ -19,7 +19,7 @@ Partial Public NotInheritable Class GeoRegCode
 				' For each term, this fits the model without that term's columns and stores the
 				' resulting log-likelihood against the term.
 				For NumActiveXsStart = 1 + RSum.Model.Intercept To RSum.Model.NumTerms
-					Reporting.ProgressReporter.DoEvents2()
+					Reporting.ProgressReporter.DoEvents()
 					_currentModel = CurSubModel.Clone()
 					ReDim _currentModel.IXD(RSum.Model.NumXs)
 					i = 0

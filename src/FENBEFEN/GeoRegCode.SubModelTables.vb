@@ -27,7 +27,7 @@ Partial Public NotInheritable Class GeoRegCode
             If LineCount = 0 Then
                 Report.TitleRuler = Rulers(1)
                 Call ReportPrinter.WriteTitleBlock(Report)
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
                 Call ReportPrinter.ApplyTabStops(Rulers(1), Report)
                 Call ReportPrinter.ApplyFormatting(Report, 1, 1)
                 Call ReportPrinter.WriteTitle2(StringTable.GetString(1072424), 0, Report)

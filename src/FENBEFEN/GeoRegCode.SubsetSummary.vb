@@ -32,7 +32,7 @@ Dim SSPseudoR2 As Double, Temp As Double, Temp2 As Double
             If LineCount = 0 Then
                 Report.TitleRuler = Rulers(1)
                 ReportPrinter.WriteTitleBlock(Report)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 ReportPrinter.ApplyTabStops(Rulers(1), Report)
                 ReportPrinter.ApplyFormatting(Report, 1, 1)

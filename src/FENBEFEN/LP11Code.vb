@@ -257,7 +257,7 @@ L2:
                 ' Every 1000 rows the UI gets a turn and a progress note is written, at rows 1000,
                 ' 2000 and so on.
                 If o Mod 1000 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(AnalysisPanel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(o))
                 End If
                 'check for row filters

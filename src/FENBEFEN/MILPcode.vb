@@ -313,7 +313,7 @@ L2:
 
             ' Every 1000 rows, pending events are processed and progress is noted.
             If r Mod 1000 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(AnalysisPanel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(r))
             End If
 

@@ -482,8 +482,8 @@ Namespace FENBEFEN
                                 End If
                             End With
                         Next J
-                        ' DoEvents2 runs once after all rows are stored, not per row.
-                        Call ProgressReporter.DoEvents2()
+                        ' DoEvents runs once after all rows are stored, not per row.
+                        Call ProgressReporter.DoEvents()
                     End If
                 Case 9
                     ReportSettings.PageLayout.OutputWidth = 15

@@ -235,7 +235,7 @@ Namespace FENBEFEN
 
                             _crossTab.Break(_crossTab.RowVar) = CType(_crossTab.ByRvars(rowIndex).Clone(), Factors.FactorType)
 
-                            Call ProgressReporter.DoEvents2()
+                            Call ProgressReporter.DoEvents()
 
                             Call SummaryStatistics.ComputeBreakSummary(_crossTab.Bp(1), _crossTab.Break, _crossTab.BreakValues, _crossTab.BreakCounts, _crossTab.BreakLabels, _crossTab.BreakRows, _panelForm)
 

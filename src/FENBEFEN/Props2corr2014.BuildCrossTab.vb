@@ -161,7 +161,7 @@ Partial Public NotInheritable Class Props2corr2014
                         _document.Ptt.Line3a = ""
                         _document.Ptt.Line3b = ""
                         _crossTab.Break(_crossTab.RowVar) = CType(_crossTab.ByRvars(rowIndex).Clone(), Factors.FactorType)
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         SummaryStatistics.ComputeBreakSummary(_crossTab.Bp(1), _crossTab.Break, _crossTab.BreakValues, _crossTab.BreakCounts, _crossTab.BreakLabels, _crossTab.BreakRows, _panel)
                         ' The output width is the break count plus 6.
                         ReportSettings.PageLayout.OutputWidth = _crossTab.Bp(1).NumBreaks + 6

@@ -281,7 +281,7 @@ ErrorLine:
             ' Every 1000 rows the UI is given time to update, and the row count is posted to the
             ' notes.
             If iRow Mod 1000 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(AnalysisPanel.RichTextBox_Notes, StringTable.GetString(570922) & iRow)
             End If
             If FilterEngine.IsRowAllowed(iRow) Then

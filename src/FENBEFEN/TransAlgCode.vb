@@ -209,7 +209,7 @@ Public NotInheritable Class TransAlgCode
             ' Progress is reported every 1000 records so the UI can process events during long
             ' reads.
             If iv Mod 1000 = 0 Then
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
                 NoteWriter.AppendText(AnalysisPanel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(iv))
             End If
             If FilterEngine.IsRowAllowed(iv) Then

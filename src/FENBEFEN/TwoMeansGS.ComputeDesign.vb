@@ -415,7 +415,7 @@ Namespace FENBEFEN
                     Next Factor1Index
                     ColumnWriter.WriteBreakTable(Reference, Sheet, _breakParams, _factors, _grid, False, False, 0)
                     ReportSettings.PageLayout.OutputWidth = 100
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     ' Each unordered pair of break groups runs once per [Step]. Three groups give
                     ' the pairs (1,2), (1,3) and (2,3), so three runs per step.
                     For Factor1Index = 1 To [Step]

@@ -55,7 +55,7 @@ Partial Public NotInheritable Class TwoMeansGS
         Reporting.ReportPrinter.AddSectionEntry(57, 57, TitleRow, _sectionLists)
 
         _report.TitleRuler = _rulers(6)
-        Reporting.ProgressReporter.DoEvents2()
+        Reporting.ProgressReporter.DoEvents()
 
         Reporting.ReportPrinter.WriteTitleBlock(_report)
 
@@ -92,7 +92,7 @@ Partial Public NotInheritable Class TwoMeansGS
             ' 858569 title in place of 584940. Keep all three copies in step with the first
             ' header.
             _report.TitleRuler = _rulers(6)
-            Reporting.ProgressReporter.DoEvents2()
+            Reporting.ProgressReporter.DoEvents()
 
             Reporting.ReportPrinter.WriteTitleBlock(_report)
 
@@ -118,7 +118,7 @@ Partial Public NotInheritable Class TwoMeansGS
         If AlphaCount + Reporting.ReportSettings.PageLayout.CurrentPage > Reporting.ReportSettings.PageLayout.PageLimit Then
             _report.TitleRuler = _rulers(6)
 
-            Reporting.ProgressReporter.DoEvents2()
+            Reporting.ProgressReporter.DoEvents()
 
             Reporting.ReportPrinter.WriteTitleBlock(_report)
 
@@ -143,7 +143,7 @@ Partial Public NotInheritable Class TwoMeansGS
         If AlphaCount + Reporting.ReportSettings.PageLayout.CurrentPage > Reporting.ReportSettings.PageLayout.PageLimit Then
             _report.TitleRuler = _rulers(6)
 
-            Reporting.ProgressReporter.DoEvents2()
+            Reporting.ProgressReporter.DoEvents()
 
             Reporting.ReportPrinter.WriteTitleBlock(_report)
 

@@ -54,7 +54,7 @@ Partial Public NotInheritable Class TwoMeansGS
             If RowCounter Mod 1000 = 0 Then
                 ' This lets the form repaint during long reads. Notes appear only on rows that are
                 ' multiples of 1000.
-                Reporting.ProgressReporter.DoEvents2()
+                Reporting.ProgressReporter.DoEvents()
                 Reporting.NoteWriter.AppendText(_panel.RichTextBox_Notes, Reporting.StringTable.GetString(570922) & CStr(RowCounter))
             End If
 

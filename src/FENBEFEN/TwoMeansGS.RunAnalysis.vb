@@ -49,7 +49,7 @@ Partial Public NotInheritable Class TwoMeansGS
       For RowCounter = 1 To SampleCount
          ' This runs on rows 1, 1001, 2001 and so on. It lets the UI respond and logs progress.
          If RowCounter Mod 1000 = 1 Then
-            Reporting.ProgressReporter.DoEvents2()
+            Reporting.ProgressReporter.DoEvents()
 
             Reporting.NoteWriter.AppendText(_panel.RichTextBox_Notes, Reporting.StringTable.GetString(570922) & CStr(RowCounter))
          End If
@@ -76,7 +76,7 @@ Partial Public NotInheritable Class TwoMeansGS
       Next                           ' RowCounter
       For RowCounter = 1 To SampleCount
          If RowCounter Mod 1000 = 1 Then
-            Reporting.ProgressReporter.DoEvents2()
+            Reporting.ProgressReporter.DoEvents()
 
             Reporting.NoteWriter.AppendText(_panel.RichTextBox_Notes, Reporting.StringTable.GetString(570922) & CStr(RowCounter))
          End If

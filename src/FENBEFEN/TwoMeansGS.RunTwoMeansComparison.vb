@@ -196,16 +196,16 @@ Partial Public NotInheritable Class TwoMeansGS
             .NumPlots = 0
             If Region <> 0 Then
                 Call PlotRenderer.CreateHistogram("", PlotTemplates(24).ParagraphValues(0), CInt(PlotTemplates(25).ParagraphValues(0)), PlotTemplates(24).IntValue, .NumPlots, Notices, .Nobs(1), .X1, StringTable.GetString(39112), Factor1Label, _panel)
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
                 Call PlotRenderer.CreateHistogram("", PlotTemplates(24).ParagraphValues(0), CInt(PlotTemplates(25).ParagraphValues(0)), PlotTemplates(24).IntValue, .NumPlots, Notices, .Nobs(2), .X2, StringTable.GetString(39112), Factor2Label, _panel)
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
             End If
             If Bias <> 0 Then
                 Call InitializePlotSettings()
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
                 SecondValue = Factor1Cell
                 Call PlotRenderer.CreateProbPlot(PlotTemplates(28), PlotTemplates(29), ScratchIndex, .NumPlots, Notices, .Nobs(1), .X1, Factor1Label, _panel, 1, 0.0#)
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
                 If Factor2Cell.VarNo > 0 Then
                     FourthValue = Factor2Cell
                     Call PlotRenderer.CreateProbPlot(PlotTemplates(28), PlotTemplates(29), ScratchIndex, .NumPlots, Notices, .Nobs(2), .X2, Factor2Label, _panel, 1, 0.0#)
@@ -213,7 +213,7 @@ Partial Public NotInheritable Class TwoMeansGS
                     FourthValue = Factor2Cell
                     Call PlotRenderer.CreateProbPlot(PlotTemplates(28), PlotTemplates(29), ScratchIndex, .NumPlots, Notices, .Nobs(2), .X2, Factor2Label, _panel, 1, 0.0#)
                 End If
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
             End If
         End With
         If (Alignment <> 0) And (_looks(CurrentIndex).M1.N > 0) And (_looks(CurrentIndex).M2.N > 0) Then
@@ -281,7 +281,7 @@ Partial Public NotInheritable Class TwoMeansGS
                 End With
             Next K
             Call BoxPlotRendering.RunBoxPlotDialog(PlotTemplates(35), BoxPlot, _looks(CurrentIndex).NumPlots, Notices, _panel)
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
         End If
     End Sub
 #End Region

@@ -48,7 +48,7 @@ Partial Public NotInheritable Class TwoMeansGSa
 		Reporting.ReportPrinter.AddSectionEntry(57, 57, SectionIndex, _sectionLists)
 		
 		_report.TitleRuler = _rulers(6)
-		Reporting.ProgressReporter.DoEvents2()
+		Reporting.ProgressReporter.DoEvents()
 		Reporting.ReportPrinter.WriteTitleBlock(_report)
 		Reporting.ReportPrinter.ApplyTabStops(_rulers(1), _report)
 		Reporting.ReportPrinter.ApplyFormatting(_report, 1, 1)
@@ -71,7 +71,7 @@ Partial Public NotInheritable Class TwoMeansGSa
 		' column headers are repeated.
 		If Reporting.ReportSettings.PageLayout.CurrentPage + _alphaCount > Reporting.ReportSettings.PageLayout.PageLimit Then
 			_report.TitleRuler = _rulers(6)
-			Reporting.ProgressReporter.DoEvents2()
+			Reporting.ProgressReporter.DoEvents()
 			Reporting.ReportPrinter.WriteTitleBlock(_report)
 			Reporting.ReportPrinter.ApplyTabStops(_rulers(1), _report)
 			Reporting.ReportPrinter.ApplyFormatting(_report, 1, 1)
@@ -90,7 +90,7 @@ Partial Public NotInheritable Class TwoMeansGSa
 		
 		If Reporting.ReportSettings.PageLayout.CurrentPage + _alphaCount > Reporting.ReportSettings.PageLayout.PageLimit Then
 			_report.TitleRuler = _rulers(6)
-			Reporting.ProgressReporter.DoEvents2()
+			Reporting.ProgressReporter.DoEvents()
 			Reporting.ReportPrinter.WriteTitleBlock(_report)
 			Reporting.ReportPrinter.ApplyTabStops(_rulers(1), _report)
 			Reporting.ReportPrinter.ApplyFormatting(_report, 1, 1)
@@ -108,7 +108,7 @@ Partial Public NotInheritable Class TwoMeansGSa
 		' headers.
 		If Reporting.ReportSettings.PageLayout.CurrentPage + _alphaCount > Reporting.ReportSettings.PageLayout.PageLimit Then
 			_report.TitleRuler = _rulers(6)
-			Reporting.ProgressReporter.DoEvents2()
+			Reporting.ProgressReporter.DoEvents()
 			Reporting.ReportPrinter.WriteTitleBlock(_report)
 			Reporting.ReportPrinter.ApplyTabStops(_rulers(1), _report)
 			Reporting.ReportPrinter.ApplyFormatting(_report, 1, 1)

@@ -214,18 +214,18 @@ Partial Public NotInheritable Class TwoMeansGSa
 
                 If _marginRight <> 0 Then
                     Call PlotRenderer.CreateHistogram("", _chartElements(24).ParagraphValues(0), CInt(_chartElements(25).ParagraphValues(0)), _chartElements(24).PlotIndex, .NumPlots, _stringArrayOne, .Nobs(1), .X1, StringTable.GetString(39112), _dataSource, _panel)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     Call PlotRenderer.CreateHistogram("", _chartElements(24).ParagraphValues(0), CInt(_chartElements(25).ParagraphValues(0)), _chartElements(24).PlotIndex, .NumPlots, _stringArrayOne, .Nobs(2), .X2, StringTable.GetString(39112), _dataTag, _panel)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
 
                 If _gridStep <> 0 Then
                     Call sngBoxPlot()
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
 
                     _endValue = _factorCell1
                     Call PlotRenderer.CreateProbPlot(_chartElements(28), _chartElements(29), _factorCursor, .NumPlots, _stringArrayOne, .Nobs(1), .X1, _dataSource, _panel, 1, 0)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     If _factorCell2.VarNo > 0 Then
                         _maxSpec = _factorCell2
                         Call PlotRenderer.CreateProbPlot(_chartElements(28), _chartElements(29), _factorCursor, .NumPlots, _stringArrayOne, .Nobs(2), .X2, _dataTag, _panel, 1, 0)
@@ -233,7 +233,7 @@ Partial Public NotInheritable Class TwoMeansGSa
                         _maxSpec = _factorCell2
                         Call PlotRenderer.CreateProbPlot(_chartElements(28), _chartElements(29), _factorCursor, .NumPlots, _stringArrayOne, .Nobs(2), .X2, _dataTag, _panel, 1, 0)
                     End If
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
 
                 If _offsetY <> 0 And _looks(_currentIndex).M1.N > 0 And _looks(_currentIndex).M2.N > 0 Then
@@ -319,7 +319,7 @@ Partial Public NotInheritable Class TwoMeansGSa
 
                     Next JJ
                     Call BoxPlotRendering.RunBoxPlotDialog(_chartElements(35), _boxPlotSpec, _looks(_currentIndex).NumPlots, _stringArrayOne, _panel)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
             End If
         End With

@@ -53,10 +53,10 @@ Partial Public NotInheritable Class TwoMeansGSa
         ' The first pass keeps in Diff the largest value seen in either group where the grouping
         ' cell is not missing. It starts at 0, so negative values never raise it.
         For _currentRow = 1 To _lastRow
-            ' Progress is written on rows 1, 1001, 2001 and so on, and DoEvents2 runs at the same
+            ' Progress is written on rows 1, 1001, 2001 and so on, and DoEvents runs at the same
             ' points.
             If _currentRow Mod 1000 = 1 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & _currentRow)
             End If
             If FilterEngine.IsRowAllowed(_currentRow) Then
@@ -80,7 +80,7 @@ Partial Public NotInheritable Class TwoMeansGSa
 
         For _currentRow = 1 To _lastRow
             If _currentRow Mod 1000 = 1 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & _currentRow)
             End If
             If FilterEngine.IsRowAllowed(_currentRow) Then

@@ -125,10 +125,10 @@ Partial Public NotInheritable Class TwoMeansGSa
                 ArraySorter.SortNumber(.M1.N, X1)
 
                 ReDim Preserve X2(.M2.N)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 ArraySorter.SortNumber(.M2.N, X2)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 ReDim Preserve SubDiff(.Diff.N)
 
                 ArraySorter.SortNumber(.Diff.N, SubDiff)
@@ -180,17 +180,17 @@ Partial Public NotInheritable Class TwoMeansGSa
                 ' A nonzero first paragraph value in a chart element turns that chart on.
                 If _chartElements(109).ParagraphValues(0) <> 0 Then
                     RenderHistograms()
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
 
                 If _chartElements(163).ParagraphValues(0) <> 0 Then
                     RenderProbabilityPlots()
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
 
                 If _chartElements(166).ParagraphValues(0) <> 0 Then
                     RenderGroupSequentialPlot()
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
             End If
         End With

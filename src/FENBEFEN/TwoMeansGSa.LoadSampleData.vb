@@ -32,7 +32,7 @@ Partial Public NotInheritable Class TwoMeansGSa
             ' Progress is shown on rows 1000, 2000 and so on, whether or not the row passes the
             ' filter.
             If _currentRow Mod 1000 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(_currentRow))
             End If
             If FilterEngine.IsRowAllowed(_currentRow) Then

@@ -12,7 +12,7 @@ Partial Public NotInheritable Class TwoMeansGSa
     Private Sub RenderHistograms()
         With _looks(_currentIndex)
             PlotRenderer.CreateHistogram("", _chartElements(24).ParagraphValues(0), CInt(_chartElements(25).ParagraphValues(0)), _chartElements(24).PlotIndex, .NumPlots, _stringArrayOne, CInt(.Nobs(1)), .X1, StringTable.GetString(39112), _dataSource, _panel)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             PlotRenderer.CreateHistogram("", _chartElements(24).ParagraphValues(0), CInt(_chartElements(25).ParagraphValues(0)), _chartElements(24).PlotIndex, .NumPlots, _stringArrayOne, CInt(.Nobs(2)), .X2, StringTable.GetString(39112), _dataTag, _panel)
         End With
     End Sub
@@ -21,7 +21,7 @@ Partial Public NotInheritable Class TwoMeansGSa
     Private Sub RenderProbabilityPlots()
         With _looks(_currentIndex)
             PlotRenderer.CreateProbPlot(_chartElements(28), _chartElements(29), _factorCursor, .NumPlots, _stringArrayOne, CInt(.Nobs(1)), .X1, _dataSource, _panel, 1, 0)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             PlotRenderer.CreateProbPlot(_chartElements(28), _chartElements(29), _factorCursor, .NumPlots, _stringArrayOne, CInt(.Nobs(2)), .X2, _dataTag, _panel, 1, 0)
         End With
     End Sub

@@ -54,7 +54,7 @@ Partial Public NotInheritable Class ZIPcode
 			If xo Mod 20 = 0 Then
 
 
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				NoteWriter.AppendText(NotesPanel.RichTextBox_Notes, StringTable.GetString(920181) & xo)
 
 			End If
@@ -299,7 +299,7 @@ Partial Public NotInheritable Class ZIPcode
 		Next xo
 
 
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 		' Each submodel needs at least one stored row and a positive total frequency. This also
 		' keeps the MuBar divisions below from being reached with empty sums.

@@ -133,7 +133,7 @@ Partial Public NotInheritable Class ZIPcode
                 SubModel.Beta(I) = SubModel.BetaNew(I)
             Next I
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             IRow = 0
             ' Fresh arrays each pass keep the previous pass's sums from carrying over.

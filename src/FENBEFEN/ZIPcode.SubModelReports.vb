@@ -32,7 +32,7 @@ Partial Public NotInheritable Class ZIPcode
             If _linesOnPage = 0 Then
                 _heading.TitleRuler = _rulers(1)
                 ReportPrinter.WriteTitleBlock(_heading)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 ReportPrinter.ApplyTabStops(_rulers(1), _heading)
                 ReportPrinter.ApplyFormatting(_heading, 1, 1)
                 ReportPrinter.WriteTitle2(StringTable.GetString(1072424), 0, _heading)
@@ -153,7 +153,7 @@ Partial Public NotInheritable Class ZIPcode
             If _linesOnPage = 0 Then
                 _heading.TitleRuler = _rulers(1)
                 ReportPrinter.WriteTitleBlock(_heading)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 ReportPrinter.ApplyTabStops(_rulers(1), _heading)
                 ReportPrinter.ApplyFormatting(_heading, 1, 1)
                 ReportPrinter.WriteTitle2(StringTable.GetString(867185), 0, _heading)

@@ -30,13 +30,13 @@ Partial Public NotInheritable Class ZIPcode
         'make headings
         For IC = 1 To RegSumInstance.Mdl(0).NumRows.Total
 
-            If IC Mod 10 = 0 Then Call ProgressReporter.DoEvents2()
+            If IC Mod 10 = 0 Then Call ProgressReporter.DoEvents()
 
             If _linesOnPage = 0 Then
 
                 _heading.TitleRuler = _rulers(9)
 
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
 
                 Call ReportPrinter.WriteTitleBlock(_heading)
 
@@ -221,11 +221,11 @@ Partial Public NotInheritable Class ZIPcode
         Next X
 
         For IC = 1 To RegSumInstance.Mdl(0).NumRows.Total
-            If IC Mod 10 = 0 Then Call ProgressReporter.DoEvents2()
+            If IC Mod 10 = 0 Then Call ProgressReporter.DoEvents()
 
             If _linesOnPage = 0 Then
                 _heading.TitleRuler = _rulers(9)
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
 
                 Call ReportPrinter.WriteTitleBlock(_heading)
 

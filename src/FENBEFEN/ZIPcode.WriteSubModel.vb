@@ -27,7 +27,7 @@ Partial Public NotInheritable Class ZIPcode
             If _linesOnPage = 0 Then
                 _heading.TitleRuler = _rulers(1)
                 Call ReportPrinter.WriteTitleBlock(_heading)
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
                 Call ReportPrinter.ApplyTabStops(_rulers(1), _heading)
                 Call ReportPrinter.ApplyFormatting(_heading, 1, 1)
                 Call ReportPrinter.WriteTitle2(StringTable.GetString(1342946), 0, _heading)

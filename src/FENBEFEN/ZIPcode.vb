@@ -150,7 +150,7 @@ Partial Public NotInheritable Class ZIPcode
             GoTo ShowFormError
         End If
 
-        Call Reporting.ProgressReporter.DoEvents2()
+        Call Reporting.ProgressReporter.DoEvents()
         Call Reporting.ReportPrinter.ResetDocument(_heading)
         CellGroups(197).ParagraphValues(0) = 0
         CellGroups(198).ParagraphValues(0) = 0
@@ -161,7 +161,7 @@ Partial Public NotInheritable Class ZIPcode
             SectionCount = 0
         End If
         Call InitRulerTables()
-        Call Reporting.ProgressReporter.DoEvents2()
+        Call Reporting.ProgressReporter.DoEvents()
 
         Reporting.NoteWriter.AppendText(NotesPanel.RichTextBox_Notes, Reporting.StringTable.GetString(852774))
         ' A form error from BuildModelSums stops the run before labels are built or the models are
@@ -227,7 +227,7 @@ Partial Public NotInheritable Class ZIPcode
                 ' When the model has an intercept, term 1 gets a note line but no plot.
                 If R.Mdl(0).Intercept <> 0 And i = 1 Then
                 Else
-                    Call Reporting.ProgressReporter.DoEvents2()
+                    Call Reporting.ProgressReporter.DoEvents()
                     Call BuildPlotSpec(R, M, i, 6, 178, 179, 14)
                 End If
             Next i
@@ -235,7 +235,7 @@ Partial Public NotInheritable Class ZIPcode
                 Reporting.NoteWriter.AppendText(NotesPanel.RichTextBox_Notes, Reporting.StringTable.GetString(1341093) & i.ToString)
                 If R.Mdl(1).Intercept <> 0 And i = 1 Then
                 Else
-                    Call Reporting.ProgressReporter.DoEvents2()
+                    Call Reporting.ProgressReporter.DoEvents()
                     Call BuildPlotSpec(R, M, i, 7, 178, 179, 14)
                 End If
             Next i
@@ -257,7 +257,7 @@ Partial Public NotInheritable Class ZIPcode
                 Reporting.NoteWriter.AppendText(NotesPanel.RichTextBox_Notes, Reporting.StringTable.GetString(1071622) & i.ToString)
                 If R.Mdl(0).Intercept <> 0 And i = 1 Then
                 Else
-                    Call Reporting.ProgressReporter.DoEvents2()
+                    Call Reporting.ProgressReporter.DoEvents()
                     Call BuildPlotSpec(R, M, i, 5, 255, 256, 14)
                 End If
             Next i
@@ -265,7 +265,7 @@ Partial Public NotInheritable Class ZIPcode
                 Reporting.NoteWriter.AppendText(NotesPanel.RichTextBox_Notes, Reporting.StringTable.GetString(1341140) & i.ToString)
                 If R.Mdl(1).Intercept <> 0 And i = 1 Then
                 Else
-                    Call Reporting.ProgressReporter.DoEvents2()
+                    Call Reporting.ProgressReporter.DoEvents()
                     Call BuildPlotSpec(R, M, i, 8, 255, 256, 14)
                 End If
             Next i

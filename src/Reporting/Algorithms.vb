@@ -26,7 +26,7 @@ Friend Module Algorithms
             Next
             For col = 1 To state.NumCandidates
                 If col Mod 100 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
                 For factor = 1 To state.NumFactors
                     If isCategorical(factor) = 1 Then
@@ -565,7 +565,7 @@ Friend Module Algorithms
         ' Grouped products are expanded one at a time, and the loop ends when a pass no longer
         ' changes the text.
         Do
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             work = ParseGroup(expanded, state.MaxOrder, status, state.ErrorMessage)
             If Len(state.ErrorMessage) > 0 Then
                 Exit Sub
@@ -635,7 +635,7 @@ Friend Module Algorithms
             End If
         Next
         state.NumTerms = count
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         For i = 1 To state.NumTerms
             If i = 1 Then
                 expanded = parts(i)
@@ -807,7 +807,7 @@ Friend Module Algorithms
 
         Do
             If ReportSettings.AllowDoEvents Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
             length = Len(work)
             status = 0
@@ -1221,7 +1221,7 @@ Friend Module Algorithms
             ' group when it ends in a closing token.
             For r = status - 1 To 1 Step -1
                 If ReportSettings.AllowDoEvents Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
                 ch = Mid(text, r, 1)
                 If depth = 0 Then
@@ -1973,7 +1973,7 @@ Friend Module Algorithms
             ReDim rowIndex(state.NumParameters)
             ReDim colIndex(state.NumParameters)
             For start = 1 To state.NumStarts
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(form.RichTextBox_Notes, StringTable.GetString(1028376) & CStr(start))
                 ' During rank-one updates the determinant is tracked relative to the start matrix.
                 ' It is replaced by the exact value after re-inversion below.

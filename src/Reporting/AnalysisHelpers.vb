@@ -477,7 +477,7 @@ Partial Module AnalysisHelpers
         For r = 1 To ogt.ColumnCount
             ' Every 1000 rows, events are pumped and a progress note is written.
             If r Mod 1000 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(Pan.RichTextBox_Notes, StringTable.GetString(940896) & CStr(r))
             End If
             ' With RowCount above zero, only rows whose Var(Seed) equals RowCount are kept. When
@@ -575,7 +575,7 @@ Partial Module AnalysisHelpers
                     SortedValue(1) = GV(Order(1))
                     For r = 2 To NumValues
                         If r Mod 1000 = 0 Then
-                            ProgressReporter.DoEvents2()
+                            ProgressReporter.DoEvents()
                             NoteWriter.AppendText(Pan.RichTextBox_Notes, StringTable.GetString(570922) & CStr(r))
                         End If
                         SortedValue(r) = GV(Order(r)) + SortedValue(r - 1)

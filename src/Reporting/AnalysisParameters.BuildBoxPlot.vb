@@ -140,10 +140,10 @@ Partial Friend NotInheritable Class AnalysisParameters
 
         'Get the one sample results from sample one
         HypothesisTests.ComputeRankMoments(MeanKind.N, Values, MeanKind.Mean, NormTestOne.MaxMoments, LowerValues, SampleOne, Panel)
-        ProgressReporter.DoEvents2() 'Erase Message.
+        ProgressReporter.DoEvents() 'Erase Message.
         'Analyze second sample
         HypothesisTests.ComputeRankMoments(AlternativeMeanKind.N, Residuals, AlternativeMeanKind.Mean, NormTestTwo.MaxMoments, UpperValues, SampleTwo, Panel)
-        ProgressReporter.DoEvents2() 'Erase Message.
+        ProgressReporter.DoEvents() 'Erase Message.
 
         ' Element 2 of the moment array filled above is taken as the sum of squares. This has to
         ' come after ComputeRankMoments and before the t-test reads it.
@@ -164,17 +164,17 @@ Partial Friend NotInheritable Class AnalysisParameters
         PageIndex = 0
         If CountC <> 0 Then
             PlotRenderer.CreateHistogram("", Rows(24).Entries(0), CInt(Rows(25).Entries(0)), Rows(24).Position, PageIndex, Headings, GroupIndexes(1), Values, StringTable.GetString(917920) & DataSourceName, DataSourceName, Panel)
-            ProgressReporter.DoEvents2() 'Erase Message.
+            ProgressReporter.DoEvents() 'Erase Message.
             PlotRenderer.CreateHistogram("", Rows(24).Entries(0), CInt(Rows(25).Entries(0)), Rows(24).Position, PageIndex, Headings, GroupIndexes(2), Residuals, StringTable.GetString(917920) & Description, Description, Panel)
-            ProgressReporter.DoEvents2() 'Erase Message.
+            ProgressReporter.DoEvents() 'Erase Message.
         End If
 
         If Group <> 0 Then
-            ProgressReporter.DoEvents2() 'Erase Message.
+            ProgressReporter.DoEvents() 'Erase Message.
             MaximumValue = MinimumValue
             PlotRenderer.CreateProbPlot(Rows(3 * 11 - 5), Rows(3 * 11 - 4), Extent, PageIndex, Headings, GroupIndexes(1), Values, DataSourceName, Panel, 1, 0.0R)
 
-            ProgressReporter.DoEvents2() 'Erase Message.
+            ProgressReporter.DoEvents() 'Erase Message.
             If StartValue.VarNo > 0 Then 'if the frequency variable is used
                 EndValue = StartValue
                 PlotRenderer.CreateProbPlot(Rows(3 * 11 - 5), Rows(3 * 11 - 4), Extent, PageIndex, Headings, GroupIndexes(2), Residuals, Description, Panel, 1, 0.0R)
@@ -182,7 +182,7 @@ Partial Friend NotInheritable Class AnalysisParameters
                 EndValue = StartValue
                 PlotRenderer.CreateProbPlot(Rows(3 * 11 - 5), Rows(3 * 11 - 4), Extent, PageIndex, Headings, GroupIndexes(2), Residuals, Description, Panel, 1, 0.0R)
             End If
-            ProgressReporter.DoEvents2() 'Erase Message.
+            ProgressReporter.DoEvents() 'Erase Message.
         End If
 
         If Not (CountB = 0) And MeanKind.N > 0 And AlternativeMeanKind.N > 0 Then
@@ -252,7 +252,7 @@ Partial Friend NotInheritable Class AnalysisParameters
 
             BoxPlotRendering.RunBoxPlotDialog(Rows(35), BoxPlotInput, PageIndex, Headings, Panel)
 
-            ProgressReporter.DoEvents2() 'Erase Message.
+            ProgressReporter.DoEvents() 'Erase Message.
         End If
 
     End Sub

@@ -33,7 +33,7 @@ Namespace Reporting
                 ' Every 1000 rows this lets the form process events and logs the current row, so a
                 ' long scan shows progress.
                 If ObservationCount Mod 1000 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(ObservationCount))
                 End If
                 ' A row the filter rejects counts in neither group.
@@ -91,7 +91,7 @@ Namespace Reporting
 
             For ObservationCount = DecimalPlaces To Offset
                 If ObservationCount Mod 1000 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(ObservationCount))
                 End If
                 If FilterEngine.IsRowAllowed(ObservationCount) Then

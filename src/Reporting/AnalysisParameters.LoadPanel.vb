@@ -145,7 +145,7 @@ Namespace Reporting
       ColumnWriter.FillFactors(BreakParameter, Factors, DataGrid, False, False, 0)
 
       ReportSettings.PageLayout.OutputWidth = 100
-      ProgressReporter.DoEvents2()
+      ProgressReporter.DoEvents()
 
       ' With no break variables, each pair of groups is compared once. For example, 4 groups give
       ' 6 pairs. Fewer than 2 groups exits quietly, without refreshing the display or writing the
@@ -164,9 +164,9 @@ Namespace Reporting
           For ColIndex = DegreesOfFreedom + 1 To ColumnIndex
 
             LoadTwoGroupValues()
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             BuildBoxPlot()
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             WriteReport()
 
             ' This is false only for the final pair (ColumnIndex - 1, ColumnIndex), so no page
@@ -176,7 +176,7 @@ Namespace Reporting
               ReportPrinter.InsertPageBreakIfNeeded(HeData)
               ReportSettings.PageLayout.CurrentPage = 0
             End If
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
           Next ColIndex
         Next DegreesOfFreedom
@@ -189,9 +189,9 @@ Namespace Reporting
             For BreakCol = BreakRow + 1 To BreakParameter.NumBreaks
 
               LoadSingleGroupValues()
-              ProgressReporter.DoEvents2()
+              ProgressReporter.DoEvents()
               BuildBoxPlot()
-              ProgressReporter.DoEvents2()
+              ProgressReporter.DoEvents()
               WriteReport()
 
               ' A break follows every report except the one for the last column and the last pair
@@ -201,7 +201,7 @@ Namespace Reporting
                 ReportPrinter.InsertPageBreakIfNeeded(HeData)
                 ReportSettings.PageLayout.CurrentPage = 0
               End If
-              ProgressReporter.DoEvents2()
+              ProgressReporter.DoEvents()
 
             Next BreakCol
           Next BreakRow

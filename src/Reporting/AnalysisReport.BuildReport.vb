@@ -474,7 +474,7 @@ Partial Friend NotInheritable Class AnalysisReport
 				' Variable 1 is skipped while the intercept is in the model. Every plot loop below
 				' applies the same rule.
 				If Not (((Parameters2.ReportData.Intercept = 1) And (Parameters2.ActiveVar = 1))) Then
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					BuildScatterPlot(Parameters2.ActiveVar,3,104,105,9)
 				End If
 			Next GroupCount
@@ -488,7 +488,7 @@ Partial Friend NotInheritable Class AnalysisReport
 			For GroupCount = 1 To _subModel.NumActiveXs
 				Parameters2.ActiveVar = _subModel.ActiveIndex(GroupCount)
 				If Not (((Parameters2.ReportData.Intercept = 1) And (Parameters2.ActiveVar = 1))) Then
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					BuildScatterPlot(Parameters2.ActiveVar,0,108,109,9)
 				End If
 			Next GroupCount
@@ -502,7 +502,7 @@ Partial Friend NotInheritable Class AnalysisReport
 			For GroupCount = 1 To _subModel.NumActiveXs
 				Parameters2.ActiveVar = _subModel.ActiveIndex(GroupCount)
 				If Not (((Parameters2.ReportData.Intercept = 1) And (Parameters2.ActiveVar = 1))) Then
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					BuildScatterPlot(Parameters2.ActiveVar,1,108,109,9)
 				End If
 			Next GroupCount
@@ -516,7 +516,7 @@ Partial Friend NotInheritable Class AnalysisReport
 			For GroupCount = 1 To _subModel.NumActiveXs
 				Parameters2.ActiveVar = _subModel.ActiveIndex(GroupCount)
 				If Not (((Parameters2.ReportData.Intercept = 1) And (Parameters2.ActiveVar = 1))) Then
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					BuildScatterPlot(Parameters2.ActiveVar,2,108,109,9)
 				End If
 			Next GroupCount

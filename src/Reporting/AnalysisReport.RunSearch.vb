@@ -35,7 +35,7 @@ Partial Friend NotInheritable Class AnalysisReport
             ' resulting log-likelihood is stored on the term for testing it.
             If Bins <> 0 Then
                 For Margin = 1 + Parameters2.ReportData.Intercept To Parameters2.ReportData.NumTerms
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     SecondarySubModel = _subModel.Clone()
                     ' IXD is reallocated for each term, so no entries from the previous left-out
                     ' term remain.

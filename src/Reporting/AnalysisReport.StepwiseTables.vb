@@ -15,7 +15,7 @@ Partial Friend NotInheritable Class AnalysisReport
 				'Print summary heading if first option.
 				HeTestKind.TitleRuler = _rulers(1)
 				ReportPrinter.WriteTitleBlock(HeTestKind)
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				ReportPrinter.ApplyTabStops(_rulers(1), HeTestKind)
 				ReportPrinter.ApplyFormatting(HeTestKind, 1, 1)
 				ReportPrinter.WriteTitle2(StringTable.GetString(867281), 0, HeTestKind)
@@ -75,7 +75,7 @@ Partial Friend NotInheritable Class AnalysisReport
 				'Print summary heading if first option.
 				HeTestKind.TitleRuler = _rulers(1)
 				ReportPrinter.WriteTitleBlock(HeTestKind)
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				ReportPrinter.ApplyTabStops(_rulers(1), HeTestKind)
 				ReportPrinter.ApplyFormatting(HeTestKind, 1, 1)
 				ReportPrinter.WriteTitle2(StringTable.GetString(867185), 0, HeTestKind)

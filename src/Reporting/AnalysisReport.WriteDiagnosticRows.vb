@@ -85,7 +85,7 @@ Partial Friend NotInheritable Class AnalysisReport
         For [Step] = 1 To Parameters2.Summary.Total
             ' Yields to the UI every 50 steps so the form stays responsive on long reports.
             If [Step] Mod 50 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
 
             ' frequencies maps each step to an observation index; 0 means there is nothing to

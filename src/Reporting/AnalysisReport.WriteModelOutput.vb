@@ -49,7 +49,7 @@ Namespace Reporting
             ' Step is the worksheet row. Every 50 rows the UI is given a chance to process events
             ' during long writes.
             For [Step] = 1 To Parameters2.Summary.Total
-                If [Step] Mod 50 = 0 Then Call ProgressReporter.DoEvents2()
+                If [Step] Mod 50 = 0 Then Call ProgressReporter.DoEvents()
                 ' Rows whose frequency entry is zero or negative have no observation and are
                 ' skipped, so their cells are left unwritten.
                 Fold = Parameters2.frequencies([Step])

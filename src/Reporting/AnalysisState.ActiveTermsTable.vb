@@ -46,7 +46,7 @@ Partial Friend NotInheritable Class AnalysisState
                     Heterogeneity.TitleRuler = _rulers(1)
 
                     ReportPrinter.WriteTitleBlock(Heterogeneity)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     ReportPrinter.ApplyTabStops(_rulers(1), Heterogeneity)
 
                     ' Titles

@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class AnalysisState
                 If Iterations = 0 Then
                     Heterogeneity.TitleRuler = _rulers(1)
                     ReportPrinter.WriteTitleBlock(Heterogeneity)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     ReportPrinter.ApplyTabStops(_rulers(1), Heterogeneity)
                     ReportPrinter.ApplyFormatting(Heterogeneity, 1, 1)
                     ReportPrinter.WriteTitle2(StringTable.GetString(867185), 0, Heterogeneity)
@@ -119,7 +119,7 @@ Partial Friend NotInheritable Class AnalysisState
                 If Iterations = 0 Then
                     Heterogeneity.TitleRuler = _rulers(1)
                     ReportPrinter.WriteTitleBlock(Heterogeneity)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     ReportPrinter.ApplyTabStops(_rulers(1), Heterogeneity)
                     ReportPrinter.ApplyFormatting(Heterogeneity, 1, 1)
                     ReportPrinter.WriteTitle2(StringTable.GetString(867281), 0, Heterogeneity)

@@ -82,7 +82,7 @@ Partial Friend NotInheritable Class AnalysisState
                 ' Yielding to the message loop every 100 rows keeps the form responsive on large
                 ' data sets.
                 If (TestNum Mod 100) = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
                 CoxReg(TestNum).Xb = 0.0#
                 For i = 1 To Model.NumActiveXs

@@ -322,7 +322,7 @@ Partial Friend NotInheritable Class AnalysisState
             GoTo L2
         End If
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ReportPrinter.ResetDocument(Heterogeneity)
 
         ' Top is set only when Means is 0 and at least one of the two entries is 1.
@@ -333,7 +333,7 @@ Partial Friend NotInheritable Class AnalysisState
         End If
 
         InitializeRulers()
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         NoteWriter.AppendText(ParentPanel.RichTextBox_Notes, StringTable.GetString(852774))
 
         PrepareCoxData()

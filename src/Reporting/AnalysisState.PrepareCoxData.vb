@@ -65,7 +65,7 @@ Namespace Reporting
                 'Display the number of rows completed
                 If RowP Mod 20 = 0 Then
                     ' Yields to the UI every 20 rows so the notes pane updates during long reads.
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(ParentPanel.RichTextBox_Notes, StringTable.GetString(920181) & RowP)
                 End If
                 If FilterEngine.IsRowAllowed(RowP) Then
@@ -192,7 +192,7 @@ Namespace Reporting
                 End If
             Next RowP
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             'Error checking
             If _model.UsedRows <= 0 Or _model.TotalWeight <= 0.0# Then
                 _model.ErrorMessage = StringTable.GetString(949624)

@@ -16,7 +16,7 @@ Partial Friend NotInheritable Class AnalysisState
 			If Top <> 0 Then
 				For BestT = 1 To _model.DataSet.NumTerms
 					
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					
 					'Get the Xs in model not including terms of the same term BestT.
 					SecondaryCoxModel = _coxModel.Clone

@@ -339,7 +339,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
             For Height = 1 To SubModel.NumActiveXs
                 Data.ActV = SubModel.IXD(Height)
                 If Not (Data.ReportData.Intercept = 1 And Data.ActV = 1) Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     FillPlotParameters(Data.ActV, 3, 104, 105, 9)
                 End If
             Next Height
@@ -350,7 +350,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
             For Height = 1 To SubModel.NumActiveXs
                 Data.ActV = SubModel.IXD(Height)
                 If Not (Data.ReportData.Intercept = 1 And Data.ActV = 1) Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     FillPlotParameters(Data.ActV, 0, 108, 109, 9)
                 End If
             Next Height
@@ -361,7 +361,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
             For Height = 1 To SubModel.NumActiveXs
                 Data.ActV = SubModel.IXD(Height)
                 If Not (Data.ReportData.Intercept = 1 And Data.ActV = 1) Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     FillPlotParameters(Data.ActV, 1, 108, 109, 9)
                 End If
             Next Height
@@ -372,7 +372,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
             For Height = 1 To SubModel.NumActiveXs
                 Data.ActV = SubModel.IXD(Height)
                 If Not (Data.ReportData.Intercept = 1 And Data.ActV = 1) Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     FillPlotParameters(Data.ActV, 2, 108, 109, 9)
                 End If
             Next Height

@@ -22,7 +22,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
             If _linesOnPage = 0 Then
                 Report.TitleRuler = Rulers(1)
                 ReportPrinter.WriteTitleBlock(Report)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 ReportPrinter.ApplyTabStops(Rulers(1), Report)
 
                 ReportPrinter.ApplyFormatting(Report, 1, 1)

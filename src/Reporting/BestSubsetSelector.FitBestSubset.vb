@@ -32,7 +32,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
             If StyleIndex Then
                 'Drop one term at a time to get log-likes for each term
                 For Phase2 = 1 + Data.ReportData.Intercept To Data.ReportData.NumTerms
-                    Call ProgressReporter.DoEvents2()
+                    Call ProgressReporter.DoEvents()
                     SecondarySubModel = SubModel.Clone
                     ReDim SecondarySubModel.IXD(Data.ReportData.NumXs)
                     ' Keep every X column except those belonging to the dropped term. FirstIndex

@@ -136,7 +136,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
             If _linesOnPage = 0 And SummaryRows(Width).NumXs > 0 Then
                 Report.TitleRuler = Rulers(1)
                 ReportPrinter.WriteTitleBlock(Report)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 ReportPrinter.ApplyTabStops(Rulers(1), Report)
                 ReportPrinter.ApplyFormatting(Report, 1, 1)
                 ReportPrinter.WriteTitle2(StringTable.GetString(865220), 0, Report)

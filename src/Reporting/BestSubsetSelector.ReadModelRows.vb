@@ -27,7 +27,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
         For TrialCount = 1 To Data.Summary.Total
             ' Every 20 rows the UI is pumped and progress is written to the notes.
             If TrialCount Mod 20 = 0 Then
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
                 Call NoteWriter.AppendText(ParentPanel.RichTextBox_Notes, StringTable.GetString(920181) & TrialCount)
             End If
             If FilterEngine.IsRowAllowed(TrialCount) Then

@@ -55,7 +55,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
       For TrialCount = 1 To Data.Summary.Total
          ' This yields to the UI every 50 observations, for example at 50, 100 and 150.
          If TrialCount Mod 50 = 0 Then
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
          End If
          DisplayHeight = Data.frequencies(TrialCount)
          ' Observations with zero frequency produce no row and are not counted toward the page.

@@ -44,7 +44,7 @@ Namespace Reporting
                 For TrialCount = 1 To Data.Summary.Total
                     ' Yields to the UI every 50 data rows so long writes keep the form responsive.
                     If TrialCount Mod 50 = 0 Then
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                     End If
                     ' frequencies maps a data row to its observation number. A value of zero or
                     ' less leaves that row's cells untouched.

@@ -44,7 +44,7 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
 		For _selectedIndex = 1 To _analysis.NumRows
 			'Are We at a 1000 ?
 			If ((_selectedIndex Mod 1000) = 0) Then
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				NoteWriter.AppendText(_panel.RichTextBox_Notes, _
 				 StringTable.GetString(570922) & _selectedIndex)
 			End If
@@ -742,12 +742,12 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
 
 			ReDim Preserve _percentiles(CInt(_analysis.M2.N))
 			' Yielding between sorts keeps the form responsive on large data.
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			ArraySorter.SortArray(CInt(_analysis.M2.N), _percentiles)
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			ReDim Preserve _differences(CInt(_analysis.Diff.N))
 			ArraySorter.SortArray(CInt(_analysis.Diff.N), _differences)
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 		End If
 
 		'Difference Methods
@@ -816,7 +816,7 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
 		' The replicate plot is built only when a frame height is set.
 		If _frameHeight <> 0 Then
 			BuildReplicatePlot()
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 		End If
 	End Sub
 

@@ -46,7 +46,7 @@ Namespace Reporting
             '
             For _selectedIndex = 1 To _analysis.NumRows
                 If _selectedIndex Mod 1000 = 0 Then
-                    Call ProgressReporter.DoEvents2()
+                    Call ProgressReporter.DoEvents()
                     Call NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(_selectedIndex))
                 End If
                 If FilterEngine.IsRowAllowed(_selectedIndex) = False Then GoTo PassRow
@@ -315,7 +315,7 @@ PassRow:
                 End With
             Next i
             _repeatCount = _analysis.NumSubjects
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
             _analysis.M1.N = _repeatCount : _analysis.M2.N = _repeatCount : _analysis.Diff.N = _repeatCount
             mm = 0
             If _repeatCount > 0 Then
@@ -332,8 +332,8 @@ PassRow:
                 ReDim Preserve _residuals(_analysis.M1.N) : ReDim Preserve _tableCells(_analysis.M1.N) : ReDim Preserve _bufferedRows(_analysis.M1.N)
                 ' Each array is sorted in place before its moments are computed. Sorting one array
                 ' leaves the others untouched.
-                Call ArraySorter.Sort(_analysis.M1.N, _residuals) : ReDim Preserve _percentiles(_analysis.M2.N) : Call ProgressReporter.DoEvents2() : Call ArraySorter.Sort(_analysis.M2.N, _percentiles) : Call ProgressReporter.DoEvents2()
-                ReDim Preserve _differences(_analysis.Diff.N) : Call ArraySorter.Sort(_analysis.Diff.N, _differences) : Call ProgressReporter.DoEvents2()
+                Call ArraySorter.Sort(_analysis.M1.N, _residuals) : ReDim Preserve _percentiles(_analysis.M2.N) : Call ProgressReporter.DoEvents() : Call ArraySorter.Sort(_analysis.M2.N, _percentiles) : Call ProgressReporter.DoEvents()
+                ReDim Preserve _differences(_analysis.Diff.N) : Call ArraySorter.Sort(_analysis.Diff.N, _differences) : Call ProgressReporter.DoEvents()
             End If
             '
             _analysis.M1.Alpha = _analysis.CIAlpha
@@ -382,7 +382,7 @@ PassRow:
                 '
                 _analysis.Agr.DataFlag = 1
                 '
-                If _measurementItems(66).ParagraphValues(0) <> 0 Then Call BuildSubjectPlot() : Call ProgressReporter.DoEvents2()
+                If _measurementItems(66).ParagraphValues(0) <> 0 Then Call BuildSubjectPlot() : Call ProgressReporter.DoEvents()
             End If
             '
         End Sub

@@ -247,7 +247,7 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
         _analysis.CLAlphaStr = Format(_analysis.CILevel, StringTable.GetString(118566))
         NoteWriter.AppendText(_panel.RichTextBox_Notes, ReportSettings.MessageTexts(65))
         ReportPrinter.ResetDocument(_heMode)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         _rulerCount = 0
         _analysis.Corr = ReportSettings.CorrelationInfo

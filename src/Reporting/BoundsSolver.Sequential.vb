@@ -435,7 +435,7 @@ Partial Module BoundsSolver
             Else
                 SolveLook(eff(k), k, none, False, 0, lastOnly)
             End If
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         Next
     End Sub
 

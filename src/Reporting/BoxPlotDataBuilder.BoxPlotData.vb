@@ -125,7 +125,7 @@ Namespace Reporting
 			' Releases the plot data once the dialog returns.
 			ReDim BoxStruc.XYData(0)
 
-			Call ProgressReporter.DoEvents2()
+			Call ProgressReporter.DoEvents()
 
 		End Sub
 

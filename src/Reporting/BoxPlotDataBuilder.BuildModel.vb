@@ -127,7 +127,7 @@ Namespace Reporting
                             ReportPrinter.InsertPageBreakIfNeeded(_document)
                             ReportSettings.PageLayout.CurrentPage = 0
                         End If
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                     End If
                 Next
             End With

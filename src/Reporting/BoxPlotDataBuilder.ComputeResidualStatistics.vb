@@ -45,7 +45,7 @@ Private Sub ComputeResidualStatistics()
         RowUsedFlag = .A.RowUsed(RowIndex)
         RegressionEngine2.ComputePrediction(RowUsedFlag, CurrentObservation, _options)
         If RowIndex Mod 200 = 0 Then
-          ProgressReporter.DoEvents2()
+          ProgressReporter.DoEvents()
           NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(Math.Abs(RowUsedFlag)))
         End If
         If CurrentObservation.Actual <> -1.7E+308 Then
@@ -114,7 +114,7 @@ Private Sub ComputeResidualStatistics()
         'Compute the Shapiro-Wilk Test
         Sampler.ComputeWilkProb((.NumNoMissResid), .A.Resid, .SWilk, .SWilkProb, TestStatus)
         Sampler.AndersonDarling((.NumNoMissResid), .A.Resid, 2, .AD, .ADProb, TestStatus)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
       End If
 
     End With

@@ -38,7 +38,7 @@ Partial Friend NotInheritable Class BoxPlotDataBuilder
             ' Progress is posted on every hundredth observation, e.g. 100 and 200 of 250, whether
             ' or not the row is printed.
             If RowIndex Mod 100 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 With _panel
                     NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(906080) & RowIndex & StringTable.GetString(325985) & _options.Nobs)
                 End With

@@ -154,7 +154,7 @@ Namespace Reporting
          SumSquares = -1.7E+308
          For K1 = 1 To siSplTSum_TwoVar.NumRows
             ' Yields to the UI every 1000 rows so long data sets do not freeze the form.
-            If K1 Mod 1000 = 0 Then ProgressReporter.DoEvents2()
+            If K1 Mod 1000 = 0 Then ProgressReporter.DoEvents()
             ' Rows with RowUsed <= 0 are excluded from the fit and are not plotted.
             K = _options.A.RowUsed(K1)
 
@@ -196,7 +196,7 @@ Namespace Reporting
             End If
          Next K1
 
-         ProgressReporter.DoEvents2()
+         ProgressReporter.DoEvents()
          If J > 0 Then
             ' Shrinks NumRows to the count of points actually filled, so the writer ignores the
             ' unused tail of TMPData.

@@ -766,7 +766,7 @@ Partial Module BoxPlotRendering
                         .UpperAdjacent = values(groupRows(groupCount))
                         For upIndex = startIndex To (groupCount - 1)
                             If ((upIndex Mod 5000) = 0) Then
-                                ProgressReporter.DoEvents2()
+                                ProgressReporter.DoEvents()
                             End If
                             ' The upper adjacent value is the last value at or below the inner
                             ' fence whose successor lies above it. If no pair in the search

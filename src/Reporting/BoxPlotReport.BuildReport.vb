@@ -113,7 +113,7 @@ Partial Friend NotInheritable Class BoxPlotReport
             For _factorIndex = 1 To _breakParams.MaxBreaks : _factors(_factorIndex).Varin = SpecParser.ReadFirstValue(0, "") : Next _factorIndex
         End If
         ColumnWriter.LBreaks(_breakParams, _factors, _grid, False, False, 0)
-        ReportSettings.PageLayout.OutputWidth = 100 : ProgressReporter.DoEvents2()
+        ReportSettings.PageLayout.OutputWidth = 100 : ProgressReporter.DoEvents()
 
         ' Exits with the cursor restored and no display refresh, because fewer than two variables
         ' give no pair to compare.
@@ -126,11 +126,11 @@ Partial Friend NotInheritable Class BoxPlotReport
                 For _currentIteration = _factorIndex + 1 To _levelCount
 
                     Call RunGroupedMeans()
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
 
 
                     Call BuildReport()
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
 
                     ISSRWT()
 
@@ -144,7 +144,7 @@ Partial Friend NotInheritable Class BoxPlotReport
                     End If
 
 
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
 
 
                 Next _currentIteration
@@ -155,10 +155,10 @@ Partial Friend NotInheritable Class BoxPlotReport
                 For _breakRow = 1 To _breakParams.NumBreaks
                     For _breakCol = _breakRow + 1 To _breakParams.NumBreaks
                         Call RunTwoMeansTest()
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
 
                         Call BuildReport()
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
 
                         ISSRWT()
 
@@ -169,7 +169,7 @@ Partial Friend NotInheritable Class BoxPlotReport
                             ReportPrinter.InsertPageBreakIfNeeded(_document)
                             ReportSettings.PageLayout.CurrentPage = 0
                         End If
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
 
 
                     Next _breakCol

@@ -34,7 +34,7 @@ Partial Friend NotInheritable Class BoxPlotReport
             ' Every 1000 rows, pending window messages are processed and a progress note is
             ' written so the form keeps responding.
             If (_fieldCount Mod 1000) = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(_inputPanel.RichTextBox_Notes,
                     StringTable.GetString(570922) &
                     CStr(_fieldCount))
@@ -104,7 +104,7 @@ Partial Friend NotInheritable Class BoxPlotReport
 
         For _fieldCount = _recordCount To _lineCount
             If (_fieldCount Mod 1000) = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(_inputPanel.RichTextBox_Notes,
                     StringTable.GetString(570922) &
                     CStr(_fieldCount))

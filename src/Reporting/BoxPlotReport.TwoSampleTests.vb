@@ -137,9 +137,9 @@ Namespace Reporting
                 ' This needs the sorted values and the already-divided mean. Moments go into
                 ' _observedValues and _expectedValues up to MaxMoments (4).
                 HypothesisTests.ComputeRankMoments(_meanOption.N, _weightValues, _meanOption.Mean, _normalityTestOne.MaxMoments, _observedValues, _firstSample, _inputPanel)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 HypothesisTests.ComputeRankMoments(_secondMeanOption.N, _upperBounds, _secondMeanOption.Mean, _normalityTestTwo.MaxMoments, _expectedValues, _secondSample, _inputPanel)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 ' Element 2 of the moment output supplies each group's sum of squares, which the
                 ' t-test reads next.
@@ -163,18 +163,18 @@ Namespace Reporting
                 ' probability plots, and a nonzero _pageSize turns on the box plot.
                 If _marginLeft <> 0 Then
                     PlotRenderer.CreateHistogram("", _cells(24).Values(0), _cells(25).Values(0), _cells(24).Number, _columnIndex, _labels, _rankArray(1), _weightValues, StringTable.GetString(917920) & _dataFilePath, _dataFilePath, _inputPanel)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     PlotRenderer.CreateHistogram("", _cells(24).Values(0), _cells(25).Values(0), _cells(24).Number, _columnIndex, _labels, _rankArray(2), _upperBounds, StringTable.GetString(917920) & _reportTitle, _reportTitle, _inputPanel)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
 
                 If _maximumValue <> 0 Then
 
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
 
                     _secondaryValueType = _primaryValueType
                     PlotRenderer.CreateProbPlot(_cells(28), _cells(29), _factorValue, _columnIndex, _labels, _rankArray(1), _weightValues, _dataFilePath, _inputPanel, 1, 0)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
 
                     If _tertiaryValueType.VarNo > 0 Then
                         _quaternaryValueType = _tertiaryValueType
@@ -183,7 +183,7 @@ Namespace Reporting
                         _quaternaryValueType = _tertiaryValueType
                         PlotRenderer.CreateProbPlot(_cells(28), _cells(29), _factorValue, _columnIndex, _labels, _rankArray(2), _upperBounds, _reportTitle, _inputPanel, 1, 0)
                     End If
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
 
                 End If
 
@@ -276,7 +276,7 @@ Namespace Reporting
                     Next K
 
                     BoxPlotRendering.RunBoxPlotDialog(_cells(35), _boxPlotConfig, _columnIndex, _labels, _inputPanel)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     'End of Combined Boxplot Code
 
                 End If

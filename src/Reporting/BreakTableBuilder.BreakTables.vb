@@ -11,7 +11,7 @@ Namespace Reporting
         Private Sub WriteHeader()
 
             Header.TitleRuler = _rulers(1)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ReportPrinter.WriteTitleBlock(Header)
 
             ReportPrinter.ApplyFormatting(Header, 1, 1)

@@ -35,7 +35,7 @@ Namespace Reporting
             On Error GoTo ErrorHandler
             PrintExtras.Procedure = 0
             ValueTools.DisplayInputPage(ID, ColumnLabels)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             OutputOptions = CType(CInt(Legends(110).OptionVal(0)), PrintOptions)
             Select Case OutputOptions
                 Case PrintOptions.Off
@@ -70,7 +70,7 @@ Namespace Reporting
 
                     BreakVariableLoader.LoadYVariablesByMode(92, 93, 8, 122, 123, 10, 6, 7, 7, 50, BreakParams(2), ColumnFactors, Bins(2), MaxBin, LastRow, Arguments, Legends)
 
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     ' Both sides need at least one Y variable. Otherwise the matching message is
                     ' shown and nothing is tabulated.
                     If BreakParams(1).NumYVars <= 0 Then
@@ -189,7 +189,7 @@ Namespace Reporting
                         Factors(Width) = RowFactors(CurrentRow).Clone
                         For Left = 1 To BreakParams(2).NumYVars
                             Factors(Choice) = ColumnFactors(Left).Clone
-                            ProgressReporter.DoEvents2()
+                            ProgressReporter.DoEvents()
                             SummaryStatistics.TabulateCounts(BreakParams(1), Factors, SourceGrid, Weights, CellGrid, RowFlags, Panel)
                             ' The output is six columns wider than the number of breaks.
                             ReportSettings.PageLayout.OutputWidth = BreakParams(1).NumBreaks + 6
@@ -241,7 +241,7 @@ Namespace Reporting
                     With Panel
                         NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(894348))
                     End With
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     BuildBreakTable()
 
                     ' Footer is checked after BuildBreakTable. A non-empty value stops here and
@@ -271,7 +271,7 @@ Namespace Reporting
 
             End Select
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ReportPrinter.ReserveSectionSlots(0, Mode, Sections, ColumnLabels)
 
             Panel.WriteProcSettingsReport(1, Header)

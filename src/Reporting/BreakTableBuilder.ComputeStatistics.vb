@@ -62,7 +62,7 @@ Namespace Reporting
             Else
                 SampleSize = 0
             End If
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' Degrees of freedom are (used rows − 1) × (used columns − 1), less all-zero rows and
             ' columns. A True comparison converts to −1, so one more is taken off on a side with
             ' leading label rows or columns. Example: Order 4 with one label row and one empty row
@@ -134,7 +134,7 @@ Namespace Reporting
                 GutterWidth = 1.0# - NormalDistribution.ComputeLogRatio(RightMargin, Variance)
                 HeaderHeight = 1.0# - NormalDistribution.ComputeLogRatio(TopMargin, Variance)
                 FooterHeight = 1.0# - NormalDistribution.ComputeLogRatio(BottomMargin, Variance)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 ' With none of these options set, every measure below keeps its value from before
                 ' this call.
                 If Tick = 0 And Inner = 0 And Spacing = 0 Then Exit Sub

@@ -57,7 +57,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
         ' PreviousRow is the output row pointer. It is raised before each write, so the first data
         ' row lands at grid row 2.
         PreviousRow = 0
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
         ' The loop counters are class fields, not locals, and the Fill calls get no row or column
         ' argument, so keep them as fields.
         For CurrentRowIndex = 1 To RowTotal
@@ -99,7 +99,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
             ' This skips the empty separator row that RowsPerCell reserved.
             If HasTotal Then PreviousRow = PreviousRow + 1
         Next
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
         ' Statistic 6 needs a final pass once every group has been filled.
         If SectionFlags(6) <> 0 Then
             FinishStatistic6()
@@ -138,7 +138,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
         PrintSettings.SectionTreeTitleAdd = SectionTreeTitle
         PrintSettings.Page = Header.Ptt
         PrintSettings.SectionTitle = StringTable.GetString(674454)
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
         PrintSettings.Dbl = DoubleFlag
         ' One header row is used only when TitleMode is 0 and the first break's ValueLabels is 0
         ' or 1. Every other case uses two.
@@ -251,7 +251,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
         PrintSettings.SectionTreeTitleAdd = SectionTreeTitle
         PrintSettings.RowsPerCell = 1
         PrintSettings.Dbl = DoubleFlag
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
         If TitleMode = 0 Then
             Select Case BreakParams(1).ValueLabels
                 Case 0, 1

@@ -477,7 +477,7 @@ Namespace Reporting
                 ' Every 1000 rows (1000, 2000, ...) the UI gets a chance to process events and a
                 ' progress note is added.
                 If i Mod 1000 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(frm.RichTextBox_Notes, "Working on Record #" & CStr(i))
                 End If
                 ' Rows rejected by the filter never affect min or max.

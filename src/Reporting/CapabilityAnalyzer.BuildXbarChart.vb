@@ -250,7 +250,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 		_chartParams.MaWidth = CInt(MathHelper.ReadDouble(ColumnSpecs(18).ColAssign(0)))
 		_chartParams.ShowEwmaR = CInt(ColumnSpecs(52).ColAssign(0))
 		_chartParams.Ewma = MathHelper.ReadDouble(ColumnSpecs(17).ColAssign(0))
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		' Example: Ewma 0.2 gives 0.2 / 1.8 = 0.1111. The factor is left unchanged when neither
 		' EWMA chart is shown.
 		If _chartParams.ShowEwmaXbar <> 0 Or _chartParams.ShowEwmaR <> 0 Then _chartParams.EwmaFactor = _chartParams.Ewma / (2 - _chartParams.Ewma)
@@ -325,7 +325,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 		ReDim CellGrid(Repeat, 1)
 		Call CellWriter.ReadLevels(1, ColumnSpecs(56).ColAssign(0), Lengths, CellGrid)
 		Call CellWriter.ReadLevels(2, ColumnSpecs(57).ColAssign(0), Lengths, CellGrid)
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 		Batches = SpecParser.ReadFirstValue(0, ColumnSpecs(56).ColAssign(0))
 		Precision = SpecParser.ReadFirstValue(0, ColumnSpecs(57).ColAssign(0))
@@ -395,7 +395,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 			If Flag > Code Then
 				Code = Flag
 			End If
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 		Next
 
 		' For single-response input, the row count comes from the subgroup column when there is

@@ -73,7 +73,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 			' Every 1000 rows the UI is pumped and a progress note is written, so long runs stay
 			' responsive.
 			If (FirstIndex Mod 1000) = 0 Then
-				Call ProgressReporter.DoEvents2()
+				Call ProgressReporter.DoEvents()
 				With _panel
 					NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(570922) & FirstIndex)
 				End With
@@ -112,7 +112,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 		[Error] = - Efficiency
 		For TableColumns = 1 To _chartParams.obscount
 			If (TableColumns Mod 1000) = 0 Then
-				Call ProgressReporter.DoEvents2()
+				Call ProgressReporter.DoEvents()
 				With _panel
 					NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(570922) & TableColumns)
 				End With
@@ -195,7 +195,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 				End If
 			End If
 		Next TableColumns
-		Call ProgressReporter.DoEvents2()
+		Call ProgressReporter.DoEvents()
 	End Sub
 
 #End Region

@@ -43,7 +43,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                 ' far the loop has got.
                 If (TableColumns Mod 1000) = 0 Then
                     'Report on the progress of the program.
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(TableColumns))
                 End If
 
@@ -144,7 +144,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                 Sampler.AndersonDarling(Pass, Reactions, choice, WidthA, WidthB, CopyCount)
             End If
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ' Skipped when no values were used, so the percentages never divide by zero.
             If _chartParams.capcount(Columns) > 0 Then
@@ -195,7 +195,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                 _chartParams.bin(Columns, 7).Lower = _chartParams.bin(Columns, 6).Upper
             End If
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ' All z values and indices divide by Sigma, so they are left unchanged when Sigma is
             ' zero.
@@ -285,7 +285,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                     End If
                 End If
             End If
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         Next
 
     End Sub

@@ -26,7 +26,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
         HeightKind.TitleRuler = _rulers(6)
         ReportPrinter.WriteTitleBlock(HeightKind)
         ReportPrinter.ApplyTabStops(_rulers(1), HeightKind)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ReportPrinter.ApplyFormatting(HeightKind, 1, 1)
         HeightKind.FirstSectionTitle = 1
         ReportPrinter.WriteSection(StringTable.GetString(920829) & Name, StringTable.GetString(920829) & Name, 0, HeightKind)

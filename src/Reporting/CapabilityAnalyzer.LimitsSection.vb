@@ -20,7 +20,7 @@ Namespace Reporting
             ReportSettings.PageLayout.OutputWidth = 9
             ReportPrinter.WriteTitleBlock(HeightKind)
             ReportPrinter.ApplyTabStops(_rulers(1), HeightKind)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ReportPrinter.ApplyFormatting(HeightKind, 1, 1)
             HeightKind.FirstSectionTitle = 1
@@ -34,7 +34,7 @@ Namespace Reporting
             AdvanceStage()
             ' Concatenating Axial with & converts it using the current culture's number format.
             ReportPrinter.WriteCells(StringTable.GetString(922811) & Axial, 0, HeightKind)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ' Degrees of freedom for the test. One is lost always, one more when FixedMeanInt is
             ' 0, and another when StepCount is 0. For example, NodeCount 10 with both zero gives

@@ -173,7 +173,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                 ' responsive on large data.
                 If i Mod 1000 = 0 Then
 
-                    Call ProgressReporter.DoEvents2()
+                    Call ProgressReporter.DoEvents()
                     Call NoteWriter.AppendText(_panel.RichTextBox_Notes, Comment & StringTable.GetString(476397) & CStr(i))
 
                 End If
@@ -415,7 +415,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
             For Seed = _chartParams.First To _chartParams.Last
                 If Seed Mod 1000 = 0 Then
 
-                    Call ProgressReporter.DoEvents2()
+                    Call ProgressReporter.DoEvents()
                     Call NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(Seed))
 
                 End If
@@ -641,7 +641,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 
         End If
 
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
 
         ' Nothing usable was read, so the run stops with a message before any limit is computed.
         If _chartParams.MaxCount <= 0 Or _chartParams.obscount < 1 Then
@@ -699,7 +699,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                 For TableColumns = 1 To _chartParams.obscount
                     If TableColumns Mod 1000 = 0 Then
 
-                        Call ProgressReporter.DoEvents2()
+                        Call ProgressReporter.DoEvents()
                         Call NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(TableColumns))
 
                     End If
@@ -721,7 +721,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                     If Skew <> -1.7E+308 Then MaxValue = Skew
                 Next
 
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
                 If Limit > 0 Then
                     Cost = Tension / Limit
                 Else
@@ -826,7 +826,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                 End If
             End If
 
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
 
             _decimals(Columns, 0) = Compliance(Columns, 0)
             Matrix(Columns, 0) = Covariance(Columns, 0)

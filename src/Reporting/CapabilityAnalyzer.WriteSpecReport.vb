@@ -17,7 +17,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
         ' block. It changes to 32, 12 and then 8 in this method.
         ReportSettings.PageLayout.OutputWidth = 32
         Call ReportPrinter.WriteTitleBlock(HeightKind)
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
         Call ReportPrinter.ApplyFormatting(HeightKind, 1, 1)
         HeightKind.FirstSectionTitle = 1
         Call ReportPrinter.WriteSection(StringTable.GetString(724792), StringTable.GetString(724792), 0, HeightKind)

@@ -120,7 +120,7 @@ Namespace Reporting
 			QcParams.MaWidth = CInt(MathHelper.ReadDouble(ChartSeries(18).ParagraphValues(0)))
 			QcParams.ShowEwmaR = CInt(ChartSeries(52).ParagraphValues(0))
 			QcParams.Ewma = MathHelper.ReadDouble(ChartSeries(17).ParagraphValues(0))
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			' EwmaFactor is lambda/(2 - lambda), the squared-width term for EWMA limits. For
 			' example, Ewma 0.2 gives 0.2/1.8 = 0.111. It is computed only when an EWMA chart is
 			' requested; otherwise it keeps whatever ResetParams left.
@@ -188,7 +188,7 @@ Namespace Reporting
 
 			CellWriter.ParseColumnList(2, ChartSeries(57).ParagraphValues(0), Buckets, Cells)
 
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			Dimension = SpecParser.ReadFirstValue(0, ChartSeries(56).ParagraphValues(0))
 			Version = SpecParser.ReadFirstValue(0, ChartSeries(57).ParagraphValues(0))
 			Clusters = 0
@@ -240,7 +240,7 @@ Namespace Reporting
 				Status = CellWriter.CountObservations(FactorLevels(Level).Var.VarNo, [End])
 				If Status > Cursor Then Cursor = Status
 
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 			Next
 
 			[End] = Cursor

@@ -135,7 +135,7 @@ Partial Friend NotInheritable Class CapabilityCalculator
 
 		For Trials = QcParams.First To QcParams.Last
 			If Trials Mod 1000 = 0 Then
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(Trials))
 			End If
 
@@ -325,7 +325,7 @@ Partial Friend NotInheritable Class CapabilityCalculator
 				End If
 			Next
 		End If
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		' Nothing usable was read, so no chart can be built.
 		If QcParams.MaxCount <= 0 Or QcParams.obscount < 1 Then
 			Caption = Tokens(117)
@@ -356,7 +356,7 @@ Partial Friend NotInheritable Class CapabilityCalculator
 				Angle = -1.7E+308
 				For CurrentRow = 1 To QcParams.obscount
 					If CurrentRow Mod 1000 = 0 Then
-						ProgressReporter.DoEvents2()
+						ProgressReporter.DoEvents()
 						NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(CurrentRow))
 					End If
 					Confidence = SubgroupRows(CurrentRow).xbar
@@ -372,7 +372,7 @@ Partial Friend NotInheritable Class CapabilityCalculator
 					Angle = Confidence
 				Next
 
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				If Revision > 0 Then
 					Coefficient = Noise / Revision
 				Else
@@ -471,7 +471,7 @@ Partial Friend NotInheritable Class CapabilityCalculator
 				Hessian(Layer, 0) = QcParams.fixedxbar
 			End If
 
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			Surface(Layer, 0) = Plane(Layer, 0)
 			Matrix(Layer, 0) = Covariance(Layer, 0)
 			Grid(Layer, 0) = Transform(Layer, 0)
@@ -538,7 +538,7 @@ Partial Friend NotInheritable Class CapabilityCalculator
 						' moving range.
 						For CurrentRow = 1 To QcParams.obscount
 							If CurrentRow Mod 1000 = 0 Then
-								ProgressReporter.DoEvents2()
+								ProgressReporter.DoEvents()
 								NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(CurrentRow))
 							End If
 
@@ -568,7 +568,7 @@ Partial Friend NotInheritable Class CapabilityCalculator
 					Else
 						For CurrentRow = 1 To QcParams.obscount
 							If CurrentRow Mod 1000 = 0 Then
-								ProgressReporter.DoEvents2()
+								ProgressReporter.DoEvents()
 								NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(CurrentRow))
 							End If
 
@@ -602,7 +602,7 @@ Partial Friend NotInheritable Class CapabilityCalculator
 						Projection(Layer, Level) = Padding
 					Next
 
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 
 					If Limit > 0 Then
 						Inertia = Inertia / Limit
@@ -627,18 +627,18 @@ Partial Friend NotInheritable Class CapabilityCalculator
 						Volume(Layer, 1) = 0.0#
 					End If
 
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 
 					Volume(Layer, 3) = Inertia / Scale
 					Volume(Layer, 2) = Determinant / Beta
 				Next
 
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				For Level = 1 To 3
 					Projection(Layer, Level) = Padding
 				Next
 
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				' For individual values the mean and sigma are refined again from the raw first
 				' variable, re-read from each row, trimming at ±Norm·sigma.
 				If QcParams.MaxCount = 1 Then
@@ -653,7 +653,7 @@ Partial Friend NotInheritable Class CapabilityCalculator
 						Xs(Layer) = 0.0#
 						For CurrentRow = 1 To QcParams.obscount
 							If CurrentRow Mod 1000 = 0 Then
-								ProgressReporter.DoEvents2()
+								ProgressReporter.DoEvents()
 								NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(CurrentRow))
 							End If
 							' Rows past the segment's end carry a negative segment and are left
@@ -670,7 +670,7 @@ Partial Friend NotInheritable Class CapabilityCalculator
 								End If
 							End If
 						Next
-						ProgressReporter.DoEvents2()
+						ProgressReporter.DoEvents()
 						If Xs(Layer) > 0.0# Then
 							Zs(Layer) = Zs(Layer) / Xs(Layer)
 							Deviation = (Ys(Layer) - Zs(Layer) * Zs(Layer) * Xs(Layer)) / (Xs(Layer) - 1)
@@ -705,7 +705,7 @@ Partial Friend NotInheritable Class CapabilityCalculator
 					CorrelationMatrix(Layer, Level) = Projection(Layer, Level)
 					Matrix(Layer, Level) = Jacobian(Layer, Level)
 				Next
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 
 			Else
 				For Level = 1 To 3

@@ -13,7 +13,7 @@ Partial Friend NotInheritable Class CapabilityCalculator
         Call ReportPrinter.WriteTitleBlock(Orientation)
         Call ReportPrinter.ApplyTabStops(Rulers(1), Orientation)
         ReportSettings.PageLayout.OutputWidth = 12
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
         Call ReportPrinter.ApplyFormatting(Orientation, 1, 1)
         Orientation.FirstSectionTitle = 1
         Call ReportPrinter.WriteSection(Tokens(139) & Footer, Tokens(139) & Footer, 0, Orientation)
@@ -184,7 +184,7 @@ Partial Friend NotInheritable Class CapabilityCalculator
             Height = 0.0#
         End If
 
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
         ' Totals row: observed and expected both equal capcount, so differences print 0 and
         ' percents 100.
         Payloads = New Object(9) {}

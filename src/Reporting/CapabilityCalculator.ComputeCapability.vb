@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class CapabilityCalculator
 			For CurrentRow = 1 To QcParams.obscount
 				'Update user on status every 1000 observations.
 				If CurrentRow Mod 1000 = 0 Then
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(570922) & CurrentRow)
 				End If
 				'Put this observation on capbuf if it is in segment seg.
@@ -99,7 +99,7 @@ Partial Friend NotInheritable Class CapabilityCalculator
 			If (Capacity >= 8) Then
 				Sampler.AndersonDarling(Capacity, SigmaValues, 2, StartX, EndX, Direction)
 			End If
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			If (QcParams.capcount(Layer) > 0) Then
 				' This turns counts into percentages, so 3 of 150 gives 2.
 				QcParams.PrcntUs(Layer) = ((QcParams.PrcntUs(Layer) / QcParams.capcount(Layer)) * 100)
@@ -133,7 +133,7 @@ Partial Friend NotInheritable Class CapabilityCalculator
 				QcParams.bin(Layer, 1).Upper = QcParams.bin(Layer, 2).Lower
 				QcParams.bin(Layer, 7).Lower = QcParams.bin(Layer, 6).Upper
 			End If
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			If (QcParams.Sigma(Layer) > 0) Then
 				'            ' Calculate the Z- and CPK values.
 				If (QcParams.LowerSpecFlag <> 0) Then
@@ -198,7 +198,7 @@ Partial Friend NotInheritable Class CapabilityCalculator
 					End If
 				End If
 			End If
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 		Next
 	End Sub
 End Class

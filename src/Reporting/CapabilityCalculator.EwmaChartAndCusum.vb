@@ -94,7 +94,7 @@ Namespace Reporting
                             ' Every 1000 rows the UI is given a chance to process events and the
                             ' row count is written to the notes.
                             If CurrentRow Mod 1000 = 0 Then
-                                ProgressReporter.DoEvents2()
+                                ProgressReporter.DoEvents()
                                 With Panel
                                     NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(570922) & CStr(CurrentRow))
                                 End With
@@ -143,7 +143,7 @@ Namespace Reporting
                                 End If
                             End If
                         Next
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                     End If
                 Next
             End With
@@ -159,7 +159,7 @@ Namespace Reporting
             Buckets(1) = 1
             For Column = 1 To QcParams.obscount
                 If Column Mod 1000 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     With Panel
                         NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(570922) & CStr(Column))
                     End With

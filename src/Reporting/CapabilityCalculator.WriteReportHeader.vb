@@ -10,7 +10,7 @@ Namespace Reporting
 
             Call ReportPrinter.WriteTitleBlock(Orientation)
             Call ReportPrinter.ApplyTabStops(Rulers(1), Orientation)
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
 
             Call ReportPrinter.ApplyFormatting(Orientation, 1, 1)
             Orientation.FirstSectionTitle = 1
@@ -50,7 +50,7 @@ Namespace Reporting
 
             Call ReportPrinter.WriteBlankLine(Orientation)
 
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
             Call ReportPrinter.ApplyFormatting(Orientation, 1, 1)
             Orientation.FirstSectionTitle = 1
             Call ReportPrinter.WriteSection(Tokens(25) & Footer, Tokens(25) & Footer, 0, Orientation)

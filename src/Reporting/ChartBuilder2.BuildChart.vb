@@ -279,7 +279,7 @@ Partial Friend NotInheritable Class ChartBuilder2
         ChartParams.MaWidth = CInt(MathHelper.ReadDouble(Records(18).stvalue(0)))
         ChartParams.ShowEwmaR = CInt(Me.Records(52).stvalue(0))
         ChartParams.Ewma = MathHelper.ReadDouble(Records(17).stvalue(0))
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         If ChartParams.ShowEwmaXbar <> 0 Or ChartParams.ShowEwmaR <> 0 Then
             ' For example, Ewma = 0.2 gives 0.2 / 1.8 ≈ 0.1111. The factor is computed only when
             ' an EWMA plot is on; otherwise it keeps its earlier value.
@@ -361,7 +361,7 @@ Partial Friend NotInheritable Class ChartBuilder2
         ReDim Indices(Mark, 1)
         CellWriter.ReadRowValues(1, Records(56).stvalue(0), Choices, Indices)
         CellWriter.ReadRowValues(2, Records(57).stvalue(0), Choices, Indices)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         Generation = SpecParser.ReadFirstValue(0, Records(56).stvalue(0))
         Revision = SpecParser.ReadFirstValue(0, Records(57).stvalue(0))
         Hops = 0
@@ -423,7 +423,7 @@ Partial Friend NotInheritable Class ChartBuilder2
             ' columns.
             Phase = CellWriter.CountObservations(FactorsExtra(Index1).Var.VarNo, Order)
             If Phase > Mode Then Mode = Phase
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         Next Index1
         ' With InputType 0, the row count comes only from the subgroup column or the response
         ' column. This replaces the maximum found above.

@@ -29,7 +29,7 @@ Namespace Reporting
             For Column = 1 To ChartParams.obscount
                 ' Every 1000 subgroups, yield to the UI and write the count reached to the notes.
                 If Column Mod 1000 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(570922) & Column)
                 End If
                 ' Segment may be stored negative, so its absolute value gives the series index. A
@@ -138,7 +138,7 @@ Namespace Reporting
                 End If
             Next
             ' One last yield covers the remainder after the final multiple of 1000.
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         End Sub
         '*************************************************************************************************
         Private Sub CountExceptions()
@@ -181,7 +181,7 @@ Namespace Reporting
                 ' obscount.
                 For Column = 1 To ChartParams.obscount
                     If Column Mod 1000 = 0 Then
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(570922) & Column)
                     End If
 
@@ -216,7 +216,7 @@ Namespace Reporting
                         End If
                     End If
                 Next
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             Next
         End Sub
 

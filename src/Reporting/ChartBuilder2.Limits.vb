@@ -70,7 +70,7 @@ Partial Friend NotInheritable Class ChartBuilder2
 				End If
 			End If
 
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			' Secondary limits widen the extents but are not stored.
 			If ChartParams.SecondaryFlag <> 0 Then
 				Torque = Area + ChartParams.SecondaryMult * OffsetX
@@ -93,7 +93,7 @@ Partial Friend NotInheritable Class ChartBuilder2
 			End If
 
 			ControlChartRules.FitSegmentRegression(SampleIndex, ChartParams.obscount, ChartParams.ChartType, ChartParams.RangeChart, XBars, ChartParams.arbar(SampleIndex), ChartParams.brbar(SampleIndex), Panel)
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 		Next
 	End Sub
 #End Region

@@ -174,7 +174,7 @@ Partial Friend NotInheritable Class ChartBuilder2
             ' Every 1000 rows, let the UI process messages and write a progress note, so long runs
             ' stay responsive.
             If Row Mod 1000 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(570922) & Row)
             End If
             ' The mean goes to column 1 and the range or SD goes to column 2, both at the

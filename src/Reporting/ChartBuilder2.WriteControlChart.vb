@@ -33,7 +33,7 @@ Namespace Reporting
                 .TitleRuler = RulerItems(6)
                 Call ReportPrinter.WriteTitleBlock(HeKind)
                 Call ReportPrinter.ApplyTabStops(RulerItems(1), HeKind)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 Call ReportPrinter.ApplyFormatting(HeKind, 1, 1)
                 .FirstSectionTitle = 1
                 Call ReportPrinter.WriteSection(StringTable.GetString(1083066) & Unit, StringTable.GetString(1083066) & Unit, 0, HeKind)
@@ -94,7 +94,7 @@ Namespace Reporting
                 Call ReportPrinter.WriteCells(StringTable.GetString(372550), 0, ChartParams.xbarLow(SampleIndex), PointCount, ChartParams.xbarUp(SampleIndex), PointCount, HeKind)
                 Call ReportPrinter.WriteCells(ChartTitle, 0, LowerLimit, PointCount, UpperLimit, PointCount, HeKind)
                 Call ReportPrinter.WriteBlankLine(HeKind)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 Call ReportPrinter.ApplyTabStops(RulerItems(11), HeKind)
                 Call ReportPrinter.ApplyFormatting(HeKind, 1, 1)
                 .FirstSectionTitle = 1

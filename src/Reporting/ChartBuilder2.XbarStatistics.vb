@@ -143,7 +143,7 @@ Namespace Reporting
                     ReDim Switches(ChartParams.SubgroupSize)
                     ' Every 1000 rows the loop yields to the UI and writes progress to the notes.
                     If i Mod 1000 = 0 Then
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(987197) & CStr(i))
                     End If
                     CellWriter.ReadTableRow(i, ChartParams.SubgroupSize, Table, Switches, Buffer, Rank)
@@ -367,7 +367,7 @@ Namespace Reporting
                 ReDim FooterNames(ChartParams.Last)
                 For Pitch = ChartParams.First To ChartParams.Last
                     If Pitch Mod 1000 = 0 Then
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(Pitch))
                     End If
                     ' Rows that are filtered out or invalid get no XBars entry at all.
@@ -588,7 +588,7 @@ Namespace Reporting
                 Next
             End If
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ' This check runs before the trim, because ReDim Preserve to 0 rows would leave
             ' nothing to chart.
@@ -649,7 +649,7 @@ Namespace Reporting
 
                     For Column = 1 To ChartParams.obscount
                         If Column Mod 1000 = 0 Then
-                            ProgressReporter.DoEvents2()
+                            ProgressReporter.DoEvents()
                             NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(Column))
                         End If
                         Viscosity = XBars(Column).xbar
@@ -666,7 +666,7 @@ Namespace Reporting
                         End If
                     Next
 
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     If Threshold > 0 Then
                         Efficiency = Yield / Threshold
                     Else
@@ -767,7 +767,7 @@ Namespace Reporting
                     End If
                 End If
 
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 ' Plane holds sigma, Matrix R-bar, Grid s-bar and _meanTable the mean. Copying
                 ' Covariance overwrites the value sum kept in _meanTable column 1, so the grand
                 ' mean must be computed before this point.

@@ -158,7 +158,7 @@ Namespace Reporting
             RulerLength = MathHelper.ReadDouble(SeriesSettings(30).ParagraphValues(0))
             ControlChartRules.ParseSampleText(SeriesSettings(31).ParagraphValues(0), QcParams.LowerSpecFlag, QcParams.LowerSpec)
             ControlChartRules.ParseSampleText(SeriesSettings(32).ParagraphValues(0), QcParams.UpperSpecFlag, QcParams.UpperSpec)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' read fixed mean
             If QcParams.StageType = 0 Then
                 ChartCalculator.ReadFixedMean(33, 34, 35, QcParams.FixedMeanInt, QcParams.fixedxbar, SeriesSettings)
@@ -212,7 +212,7 @@ Namespace Reporting
             ' Re-read so the data-variable counts below start from the full row count.
             EndRow = CellWriter.GetCount()
             ' read rows with code from specar if schart type is <> 2
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             If QcParams.ChartType <> 2 Then
                 CellWriter.ReadVariables(SeriesSettings(1).ParagraphValues(0), 0, 0, StyleIndex, FactorSetB)
                 If StyleIndex >= 1 Then
@@ -220,7 +220,7 @@ Namespace Reporting
                     FactorSetA(1) = FactorSetB(1)
                     StartRow = FactorSetA(1).Var.VarNo
                     EndRow = CellWriter.CountObservations(StartRow, EndRow)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
                 ' StartRow 0 means no first variable was found in setting 1. The report stops with
                 ' a message.
@@ -237,7 +237,7 @@ Namespace Reporting
                 FactorSetA(QcParams.NumVars) = FactorSetB(1)
                 ClipIndex = FactorSetA(QcParams.NumVars).Var.VarNo
                 EndRow = CellWriter.CountObservations(ClipIndex, EndRow)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
             ' ClipIndex 0 means no data variable was found in setting 2.
             If ClipIndex = 0 Then
@@ -250,7 +250,7 @@ Namespace Reporting
                 QcParams.LabelVarFormat = FactorSetB(1).Var.Format
                 QcParams.LabelVarDataType = FactorSetB(1).Var.DataType
                 StartColumn = CellWriter.CountObservations(QcParams.LabelVar, EndRow)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
 
             QcParams.PointLabelVar = SpecParser.ReadFirstValue(0, SeriesSettings(228).ParagraphValues(0))
@@ -344,7 +344,7 @@ Namespace Reporting
 
             Next StyleIndex
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             If QcParams.LabelVar > 0 Then
                 CellWriter.GetVariableInfo(ImportModels.ChartColumnCodes.FormatDefinition, QcParams.LabelVar, VariableInfo)
                 ' The label variable is handled as text. Its stored format is applied only when

@@ -45,7 +45,7 @@ Partial Friend NotInheritable Class ChartBuilder4
 		ReDim FooterLabels(QcParams.Last)
 		For LastIndex = QcParams.First To QcParams.Last
 			If LastIndex Mod 100 = 0 Then
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 			End If
 			If FilterEngine.IsRowAllowed(LastIndex) Then
 				IsEnabled = IsRowValid(LastIndex)
@@ -145,7 +145,7 @@ Partial Friend NotInheritable Class ChartBuilder4
 				End If
 			End If
 		Next
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		ReDim Preserve XbarItems(QcParams.obscount)
 		For BinCount = 1 To PointCountX
 			' A segment with no observations or no positive denominator stops the whole chart.
@@ -206,7 +206,7 @@ Partial Friend NotInheritable Class ChartBuilder4
 			QcParams.pBarUp(BinCount) = -1.7E+308
 			For LabelCount = 1 To QcParams.obscount
 				If LabelCount Mod 100 = 0 Then
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 				End If
 				' Abs puts rows in gaps under the limits of the preceding segment, and rows before
 				' any segment under segment 1. Only positive segments feed the sums.
@@ -244,7 +244,7 @@ Partial Friend NotInheritable Class ChartBuilder4
 					End Select
 				End If
 			Next
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			' A lower limit below zero is raised to zero, since rates cannot be negative.
 			If QcParams.pBarLow(BinCount) < 0.0R Then QcParams.pBarLow(BinCount) = 0.0R
 			If QcParams.showtrend = 1 Then

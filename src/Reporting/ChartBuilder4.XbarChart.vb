@@ -301,7 +301,7 @@ Partial Friend NotInheritable Class ChartBuilder4
 			' Yields to the message loop every 500 rows and once more at the end, so long series
 			' keep the form responsive.
 			If SelectedIndex Mod 500 = 0 Then
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 				End If
 
 
@@ -314,7 +314,7 @@ Partial Friend NotInheritable Class ChartBuilder4
 
 
 		Next SelectedIndex
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 	End Sub
 

@@ -304,7 +304,7 @@ Namespace Reporting
             Parameters.ShowEwmaR = CInt(ResultItems(52).Values(0))
             Parameters.Ewma = MathHelper.ReadDouble(ResultItems(17).Values(0))
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ' EwmaFactor is Ewma / (2 − Ewma); for example, 0.2 gives 0.2 / 1.8 ≈ 0.111. It is
             ' left unchanged when neither EWMA plot is shown.
@@ -382,7 +382,7 @@ Namespace Reporting
 
             CellWriter.ReadRowGroups(1, ResultItems(56).Values(0), StatusCodes, PlotGridIndices)
             CellWriter.ReadRowGroups(2, ResultItems(57).Values(0), StatusCodes, PlotGridIndices)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             MatrixOrder = SpecParser.ReadFirstValue(0, ResultItems(56).Values(0))
             ZoneCount = SpecParser.ReadFirstValue(0, ResultItems(57).Values(0))
             PlotStep = 0
@@ -438,7 +438,7 @@ Namespace Reporting
                 ' response count replaces it below.
                 SectionCode = CellWriter.CountObservations(CombinedFactors(RowCount).Var.VarNo, LayerIndex)
                 If SectionCode > PrintPage Then PrintPage = SectionCode
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             Next RowCount
             If Parameters.InputType = 0 Then 'Then NOT request individual data
                 If Parameters.SubgroupType = 0 Then 'Then Variable defines subgroups

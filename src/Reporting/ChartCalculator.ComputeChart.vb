@@ -150,7 +150,7 @@ Namespace Reporting
                     ' next.
                     ReDim VisibleFlags(Parameters.SubgroupSize)
                     If Row Mod 1000 = 0 Then
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(987197) & Row)
                     End If
 
@@ -320,7 +320,7 @@ Namespace Reporting
 
                 For LayerTotal = Parameters.First To Parameters.Last
                     If LayerTotal Mod 1000 = 0 Then
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(570922) & LayerTotal)
                     End If
 
@@ -504,7 +504,7 @@ Namespace Reporting
                 Next
             End If
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' With no values or no kept subgroups the routine stops before Bars is trimmed.
             If Parameters.MaxCount <= 0 Or Parameters.obscount < 1 Then
                 ErrorMessage = WarningMessages(117)
@@ -568,7 +568,7 @@ Namespace Reporting
                     ' 6 the ranges are 3 and 2, so Spacing = 2.5.
                     For CurrentIndex = 1 To Parameters.obscount
                         If CurrentIndex Mod 1000 = 0 Then
-                            ProgressReporter.DoEvents2()
+                            ProgressReporter.DoEvents()
                             NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(570922) & CurrentIndex)
                         End If
 
@@ -584,7 +584,7 @@ Namespace Reporting
 
                         If TransverseStress <> -1.7E+308 Then YAxisScale = TransverseStress
                     Next
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     If ExportCount > 0 Then
                         Spacing = Mu / ExportCount
                     Else
@@ -686,7 +686,7 @@ Namespace Reporting
                     End If
                 End If
 
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 SigmaFactorTable(LayoutRows, 0) = GridWeights(LayoutRows, 0)
                 CenterTable(LayoutRows, 0) = Transform(LayoutRows, 0)
                 CenterTableAlt(LayoutRows, 0) = ShearDistribution(LayoutRows, 0)

@@ -70,7 +70,7 @@ Partial Friend NotInheritable Class ChartCalculator
                         'End of chart type check(XBAR,unsw,b)
                     End If
                 End If
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 ' Secondary limits use Settlement rather than PrimaryOffset. They only widen the
                 ' tracked bounds and are not stored per row.
                 If Parameters.SecondaryFlag <> 0 Then
@@ -88,7 +88,7 @@ Partial Friend NotInheritable Class ChartCalculator
                 End If
                 ControlChartRules.FitSegmentRegression(LayoutRows, Parameters.obscount, Parameters.ChartType, _
                 Parameters.RangeChart, Bars, Parameters.arbar(LayoutRows), Parameters.brbar(LayoutRows), Panel)
-				ProgressReporter.DoEvents2() '9/24/02
+				ProgressReporter.DoEvents() '9/24/02
 				'End of counter loop (row) (statement before 'next' stmt)
             Next
         End With

@@ -20,7 +20,7 @@ Namespace Reporting
                 ' Every 1000 observations the UI is pumped and the running count is written to the
                 ' notes box, so long runs stay responsive.
                 If CurrentIndex Mod 1000 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(570922) & CurrentIndex)
                 End If
                 ' The sign of the segment is ignored. Segment 0, or an empty subgroup, gets no
@@ -130,7 +130,7 @@ Namespace Reporting
 
                 End If
             Next
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         End Sub
 
         ' This procedure checks for Out of Control Action Run Rules for
@@ -163,7 +163,7 @@ Namespace Reporting
 
                     ' inform of module progress
                     If CurrentIndex Mod 1000 = 0 Then
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(570922) & CurrentIndex)
                     End If
 
@@ -195,7 +195,7 @@ Namespace Reporting
 
                     End If
                 Next
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             Next
 
         End Sub

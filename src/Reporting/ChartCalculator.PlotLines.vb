@@ -172,7 +172,7 @@ Partial Friend NotInheritable Class ChartCalculator
             ' Every 1000 subgroups the UI is pumped and a progress note is added so long runs stay
             ' responsive.
             If (AxisCount Mod 1000) = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 RichTextBox = Panel.RichTextBox_Notes
                 NoteWriter.AppendText(RichTextBox, StringTable.GetString(570922) & AxisCount)
                 Panel.RichTextBox_Notes = RichTextBox

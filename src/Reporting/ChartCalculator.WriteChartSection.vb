@@ -25,7 +25,7 @@ Namespace Reporting
       SectionElement.TitleRuler = _rulers(6)
       Call ReportPrinter.WriteTitleBlock(SectionElement)
       Call ReportPrinter.ApplyTabStops(_rulers(1), SectionElement)
-      Call ProgressReporter.DoEvents2()
+      Call ProgressReporter.DoEvents()
       Call ReportPrinter.ApplyFormatting(SectionElement, 1, 1)
       SectionElement.FirstSectionTitle = 1
       Call ReportPrinter.WriteSection(StringTable.GetString(1083066) & InputPath, StringTable.GetString(1083066) & InputPath, 0, SectionElement)
@@ -80,7 +80,7 @@ Namespace Reporting
       Call ReportPrinter.ApplyFormatting(SectionElement, 0, 0)
       Call ReportPrinter.WriteCells(LastMessage, 0, EffectiveWidth, IterationCount, EffectiveDepth, IterationCount, SectionElement)
       Call ReportPrinter.WriteBlankLine(SectionElement)
-      Call ProgressReporter.DoEvents2()
+      Call ProgressReporter.DoEvents()
 
       Call ReportPrinter.ApplyTabStops(_rulers(11), SectionElement)
       Call ReportPrinter.ApplyFormatting(SectionElement, 1, 1)

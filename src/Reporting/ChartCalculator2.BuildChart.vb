@@ -57,7 +57,7 @@ Partial Friend NotInheritable Class ChartCalculator2
 
                 For ColorIndex = .First To .Last
                     ' Yielding every 100 rows keeps the form responsive during long reads.
-                    If (ColorIndex Mod 100 = 0) Then ProgressReporter.DoEvents2()
+                    If (ColorIndex Mod 100 = 0) Then ProgressReporter.DoEvents()
                     If (FilterEngine.IsRowAllowed(ColorIndex)) Then
                         IsEnabled = ControlChartRules.KeepsRow(ColorIndex, Parameters)
                         If (IsEnabled) Then
@@ -159,7 +159,7 @@ Partial Friend NotInheritable Class ChartCalculator2
                     End If
 
                 Next ColorIndex
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 ReDim Preserve Subgroups(.obscount)
                 For PageIndex = 1 To FirstVisible
                     ' One empty segment, or a segment whose sizes sum to zero, stops the whole
@@ -228,7 +228,7 @@ Partial Friend NotInheritable Class ChartCalculator2
 
 
                     For DisplayMode = 1 To .obscount
-                        If (DisplayMode Mod 100 = 0) Then ProgressReporter.DoEvents2()
+                        If (DisplayMode Mod 100 = 0) Then ProgressReporter.DoEvents()
                         ' Held-out rows (negative segment) are given their segment's limits even
                         ' though they were left out of its sums.
                         If (System.Math.Abs(Subgroups(DisplayMode).Segment) = PageIndex) Then
@@ -272,7 +272,7 @@ Partial Friend NotInheritable Class ChartCalculator2
                         End If
                     Next
 
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     ' Counts and proportions cannot go below zero, so the lower value is floored
                     ' there.
                     If (.pBarLow(PageIndex) < 0.0#) Then .pBarLow(PageIndex) = 0.0#

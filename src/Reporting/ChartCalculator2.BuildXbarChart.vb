@@ -192,7 +192,7 @@ Partial Friend NotInheritable Class ChartCalculator2
         'Reads the upper and lower specs into common (IN COMMON)
         ControlChartRules.ParseSampleText(Cells(31).ParagraphValues(0), Parameters.LowerSpecFlag, Parameters.LowerSpec) '(IN COMMON)
         ControlChartRules.ParseSampleText(Cells(32).ParagraphValues(0), Parameters.UpperSpecFlag, Parameters.UpperSpec) '(IN COMMON)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ' Without stages, a single fixed mean is read from cells 33 to 35. With stages, a fixed
         ' mean is read per stage into Thresholds.
         If (Parameters.StageType = 0) = True Then '05/16/2007
@@ -247,7 +247,7 @@ Partial Friend NotInheritable Class ChartCalculator2
         ReDim OtherFactors(1)
         Parameters.NumVars = 0 'keep track of # variables to plot '2/2002
         Height = CellWriter.GetCount()
-        ProgressReporter.DoEvents2() 'tests if ok to proceed
+        ProgressReporter.DoEvents() 'tests if ok to proceed
         'unused from inspc plot 1 how to handle this one with 3 variables?
         If Parameters.ChartType <> 2 Then
             Call CellWriter.ReadVariables(Cells(1).ParagraphValues(0), 0, 0, ViewTop, OtherFactors)
@@ -256,7 +256,7 @@ Partial Friend NotInheritable Class ChartCalculator2
                 Factors(1) = OtherFactors(1)
                 Width = Factors(1).Var.VarNo
                 Height = CellWriter.CountObservations(Width, Height)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
             If Width = 0 Then
                 Caption = StringTable.GetString(923228)
@@ -270,7 +270,7 @@ Partial Friend NotInheritable Class ChartCalculator2
             Factors(Parameters.NumVars) = OtherFactors(1)
             StepCount = Factors(Parameters.NumVars).Var.VarNo
             Height = CellWriter.CountObservations(StepCount, Height)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         End If
         ' A zero variable number stops with the message before anything is built.
         If StepCount = 0 Then '3122005
@@ -288,7 +288,7 @@ Partial Friend NotInheritable Class ChartCalculator2
             Parameters.LabelVarFormat = OtherFactors(1).Var.Format '(IN COMMON)
             Parameters.LabelVarDataType = OtherFactors(1).Var.DataType
             OriginX = CellWriter.CountObservations(Parameters.LabelVar, Height)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         End If
 
         'Read in the point label variables from the spreadsheet.
@@ -371,7 +371,7 @@ Partial Friend NotInheritable Class ChartCalculator2
                 If Math.Abs(Factors(ViewTop).Var.VarNo - Factors(ViewTop - 1).Var.VarNo) > 1 Then LegendCount = 1
             End If
         Next ViewTop
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         If Parameters.LabelVar > 0 Then
             Call CellWriter.GetVariableInfo(ImportModels.ChartColumnCodes.FormatDefinition, Parameters.LabelVar, VariableInfo)
             ' Label columns are always treated as text. A format is copied, and formatflag set,

@@ -176,11 +176,11 @@ Namespace Reporting
 				' Messages are pumped every 500 rows and once more after the loop, so long runs
 				' keep the form responsive.
 				If CurrentRow Mod 500 = 0 Then
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 				End If
 				CellWriter.ConvertValue(Subgroups(CurrentRow).xbar, 1, 1, Subgroups(CurrentRow).Row, Offsets, Matrix)
 			Next
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 		End Sub
 
 		Private Sub ApplyReportTitles()

@@ -363,7 +363,7 @@ Namespace Reporting
             ' Section 10 is always written. Sections 100 to 115 follow their flags, and 113 is
             ' written only inside 112.
             CrossProducts.WriteSection(10, _format, _seriesData, _gridCube, _fileName, _headerSettings, _rulers)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(1248552))
 
             If _format.ShowReport1 > 0 Then

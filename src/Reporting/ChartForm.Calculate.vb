@@ -24,7 +24,7 @@ Namespace Reporting
 
             For _fontSize = 1 To _format.RowCount
                 If _fontSize Mod 50 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
                 If FilterEngine.IsRowAllowed(_fontSize) Then
                     CellWriter.ReadRecord(_fontSize, _format.MaxVar, _values, _rowValues, _pointSize)

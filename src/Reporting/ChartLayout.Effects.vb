@@ -8,7 +8,7 @@ Partial Friend NotInheritable Class ChartLayout
       Dim SampleSize() As Integer
 
       DProd(0) = Thresholds(Row)
-      ProgressReporter.DoEvents2()
+      ProgressReporter.DoEvents()
       For _rowIndex = Dimension To 1 Step -1
          ' Notes get a line only every 10th row to limit panel updates.
          If _rowIndex Mod 10 = 0 Then
@@ -33,7 +33,7 @@ Partial Friend NotInheritable Class ChartLayout
          End If
       Next _rowIndex
 
-      ProgressReporter.DoEvents2()
+      ProgressReporter.DoEvents()
       For _rowIndex = 1 To Dimension
          MatrixPrinter.MapToBlockIndex(Row, _rowIndex, ElementRow, ElementColumn)
          DProd(_rowIndex) = Loadings(ElementRow, ElementColumn)
@@ -42,7 +42,7 @@ Partial Friend NotInheritable Class ChartLayout
          DProd(0) = DProd(0) - DProd(_rowIndex) * Thresholds(_rowIndex)
       Next _rowIndex
 
-      ProgressReporter.DoEvents2()
+      ProgressReporter.DoEvents()
       Stage = 1
       ReDim SampleSize(HeaderRows)
       Rank = HeaderRows
@@ -50,11 +50,11 @@ Partial Friend NotInheritable Class ChartLayout
          If Marks(Border) > 0 Then SampleSize(Border) = 1
       Next Border
 
-      ProgressReporter.DoEvents2()
+      ProgressReporter.DoEvents()
       For Border = 1 To Rank
          If Border Mod 10 = 1 Then
             NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(896291) & CStr(Border))
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
          End If
          TableBuilder.DecomposeIndexByRadix(Border, CDbl(HeaderRows), _options, LevelCounts, CurrentLevels, _factors)
          If SampleSize(Border) = 1 Then
@@ -95,7 +95,7 @@ Partial Friend NotInheritable Class ChartLayout
          End If
       Next Border
 
-      ProgressReporter.DoEvents2()
+      ProgressReporter.DoEvents()
       ReDim CurrentLevels(_options.NumFactors)
       TableBuilder.ComputeWeightedSumOfModel(_options, CurrentLevels, IndexMap, Border)
       PlotValues(0) = DProd(0)
@@ -104,7 +104,7 @@ Partial Friend NotInheritable Class ChartLayout
             PlotValues(0) = PlotValues(0) + DProd(Column2) * Thresholds(Column2)
          End If
       Next Column2
-      ProgressReporter.DoEvents2()
+      ProgressReporter.DoEvents()
       Marks(0) = _options.TotalCount
    End Sub
 

@@ -23,7 +23,7 @@ Partial Friend NotInheritable Class ChartLayout
         On Error GoTo PROC_ERR
         InitializeRulers() '**** Get unknown flags (in yyy array)
         ValueTools.LoadLabels(procedureId, Names) '**** Called from ValidateEntries() too
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         Batch = CInt(Blocks(75).ParagraphValues(0))
         Window = CInt(Blocks(76).ParagraphValues(0))
@@ -64,7 +64,7 @@ Partial Friend NotInheritable Class ChartLayout
 
         Quota = 0
         ReportSettings.PageLayout.OutputWidth = 100 '**** ps
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ReportPrinter.ResetDocument(HeSettings)
 
 
@@ -110,7 +110,7 @@ Partial Friend NotInheritable Class ChartLayout
 
             ParseLabelRule() '**** Analyze input
             If Len(_errorMessage) > 0 Then GoTo CUSTOM_ERR
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             TableBuilder.DeriveFormulas(_options, _
                 _factors, _
                 Repeats, _
@@ -123,13 +123,13 @@ Partial Friend NotInheritable Class ChartLayout
 
             ComputeStatistics()  '**** Find Sections List
             If Len(_errorMessage) > 0 Then GoTo CUSTOM_ERR
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ParseLevelCodes() '**** Makes the yy array
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             RunAnalysis()  '**** Calculate data if all M
             If Len(_errorMessage) > 0 Then GoTo CUSTOM_ERR
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' A series with no positive weight writes no sections, but still gets the page-break
             ' handling below.
             If _options.SumWt > 0 Then
@@ -137,30 +137,30 @@ Partial Friend NotInheritable Class ChartLayout
                 If Folds <> 0 Or Groups <> 0 Or CellInfo.StoreFlag <> 0 Then
                     ComputeEffects()
                 End If
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 ' /* OUTPUT -- Analysis */
                 If Groups <> 0 Then
                     WriteReport()
                 End If
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 ' /* HEADER -- Analysis */
                 If Quota = 0 Then
                     InitializeTitle()
                 End If
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 ' /* TITLE -- Analysis */
                 HeSettings.Ptt.Line1b = ColumnWriter.FormatFactor(Effects(Tally), _
                    Batch, 0)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 ' /* OUTPUT -- Heading */
                 If Partitions <> 0 Then
                     BuildTable()
                 End If
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 ' /* EXIT -- Dividing */
                 If _options.EffectiveN > 0 Then
@@ -170,9 +170,9 @@ Partial Friend NotInheritable Class ChartLayout
                 End If
 
                 Build()
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 If Folds <> 0 Then WriteFolds()
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 If Groups <> 0 Then
                     ' Tags becomes the Aliases entries followed by the Descriptions entries; with
@@ -199,7 +199,7 @@ Partial Friend NotInheritable Class ChartLayout
                     StoreResults()
                 End If
 
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
 
             ReportSettings.PageLayout.PageBreakFlag = -1   '**** png

@@ -22,7 +22,7 @@ Namespace Reporting
                     End If
                 End If
             Next
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' The Repeats slot is the error term. It is never swept, but it counts as a partner
             ' for the later containment pass.
             IsActive(Repeats) = 0
@@ -31,7 +31,7 @@ Namespace Reporting
             ' the response. Example: 2 covariates and terms with 2 and 6 columns give Row = 11.
             Row = 1 + Increment + _options.CovariateCount
             ApplySegmentLabels()
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ReDim Basis(Row)
             ' The size check comes before the square work matrices are allocated.
             If Row > 2000 Then
@@ -55,7 +55,7 @@ Namespace Reporting
                 ' Every 50 rows, progress is written and UI messages are pumped.
                 If Axis Mod 50 = 0 Then
                     NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(895913) & CStr(Axis))
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
                 If LevelCodes(Axis) > 0 Then
                     CellWriter.ReadRecord(Axis, Spacing, Values, Entries, Highlight)
@@ -138,7 +138,7 @@ Namespace Reporting
                 For Axis = Grid To Tick
                     If Axis Mod 50 = 0 Then
                         NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(895938) & CStr(Axis))
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                     End If
                     If LevelCodes(Axis) > 0 Then
                         CellWriter.ReadRecord(Axis, Spacing, Values, Entries, Highlight)
@@ -207,7 +207,7 @@ Namespace Reporting
             MatrixPrinter.CopyMatrixWithThreshold(1, Stride, 1, Order, Correlations, Covariance, 1)
             Phase = 0
             NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(895981))
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' Covariates are swept first, then each active term's columns in column order. Phase
             ' must track that order exactly.
             For Cursor = 1 To _options.CovariateCount
@@ -232,9 +232,9 @@ Namespace Reporting
             Phase = 0
             Radius = 0
             NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(896054))
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             For Cursor = 1 To _options.CovariateCount
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 Radius = Radius + 1
                 ' The first pass starts from the matrix already fully swept. Later passes restore
                 ' it and reset Offsets before sweeping again.
@@ -255,10 +255,10 @@ Namespace Reporting
             Next
             For Cursor = 1 To _options.TermCount
                 If IsActive(Cursor) = 1 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     Radius = Radius + 1
                     NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(896125) & CStr(Radius))
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     If Radius > 1 Then
                         MatrixPrinter.CopyMatrixWithThreshold(1, Stride, 1, Order, Loadings, Covariance, 0)
                         For _rowIndex = 1 To Row
@@ -284,7 +284,7 @@ Namespace Reporting
                         If IsActive(Cursor) <> 1 Then
                             NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(896174) & CStr(Cursor))
                             If Cursor <= _options.TermCount Then
-                                ProgressReporter.DoEvents2()
+                                ProgressReporter.DoEvents()
                                 ' Only the letters before the marker take part in the cell
                                 ' grouping.
                                 Sampling = InStr(LabelTable(Cursor, 0), StringTable.GetString(37189)) - 1
@@ -312,7 +312,7 @@ Namespace Reporting
                                 Next
                                 For Axis = Grid To Tick
                                     If Axis Mod 50 = 0 Then
-                                        ProgressReporter.DoEvents2()
+                                        ProgressReporter.DoEvents()
                                         NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(896221) & CStr(Axis))
                                     End If
                                     If LevelCodes(Axis) > 0 Then
@@ -434,7 +434,7 @@ Namespace Reporting
                     SizeByFactor(Repeats) = SizeByFactor(Repeats) - SizeByFactor([End])
                 End If
             Next
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             If Estimates(Repeats) < 0.0 Then
                 Estimates(Repeats) = 0.0
             End If

@@ -56,7 +56,7 @@ Partial Friend NotInheritable Class ChartLayout
         For Axis = Grid To Tick
             ' Every 1000 rows, let the UI process events and post progress.
             If Axis Mod 1000 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(Axis))
             End If
 

@@ -105,10 +105,10 @@ Partial Friend NotInheritable Class ChartLimitCalculator
             '---Read data into matrix
             For i = 1 To _qcLevel
                 ReDim _flagArray(Parameters.SubgroupSize)
-                ' Every 1000th record calls DoEvents2 and writes the count to the notes, so
+                ' Every 1000th record calls DoEvents and writes the count to the notes, so
                 ' progress shows on long sheets.
                 If i Mod 1000 = 0 Then
-                    Call ProgressReporter.DoEvents2()
+                    Call ProgressReporter.DoEvents()
                     With _panel
                         Call NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(987197) & CStr(i))
                     End With
@@ -286,7 +286,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
             ReDim Subgroups(Parameters.Last), _headerNames(Parameters.Last), _footerNames(Parameters.Last)
             For _batchSize = Parameters.First To Parameters.Last
                 If _batchSize Mod 1000 = 0 Then
-                    Call ProgressReporter.DoEvents2()
+                    Call ProgressReporter.DoEvents()
                     With _panel
                         Call NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(570922) & CStr(_batchSize))
                     End With
@@ -487,7 +487,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
 
         End If
 
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
 
         ' With no values or no kept records, stop here before any limits are computed.
         If Parameters.MaxCount <= 0 Or Parameters.obscount < 1 Then
@@ -539,7 +539,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                 ' gets the same _pageMargin.
                 For SubgroupIndex = 1 To Parameters.obscount
                     If SubgroupIndex Mod 1000 = 0 Then
-                        Call ProgressReporter.DoEvents2()
+                        Call ProgressReporter.DoEvents()
                         With _panel
                             Call NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(570922) & CStr(SubgroupIndex))
                         End With
@@ -561,7 +561,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                         _pixelHeight = _plotGap
                     End If
                 Next
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
                 If _gridRows > 0 Then
                     _pageMargin = _decayRate / _gridRows
                 Else
@@ -665,7 +665,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                     _transformA(Row, 0) = _sampleValues(_startIndex)
                 End If
             End If
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
 
             ScaleMatrix(Row, 0) = _sectionGridB(Row, 0)
             CenterMatrix(Row, 0) = _matrixB(Row, 0)

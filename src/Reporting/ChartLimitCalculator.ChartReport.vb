@@ -105,7 +105,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
         _optionLimits(1) = 1
         For _pageNumber = 1 To Parameters.obscount
             If (_pageNumber Mod 1000 = 0) Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & _pageNumber)
             End If
@@ -159,7 +159,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
         For SubgroupIndex = 1 To Parameters.obscount
             ' Every 1000 subgroups the UI is given a turn and a progress note is written.
             If (SubgroupIndex Mod 1000 = 0) Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & SubgroupIndex)
             End If
@@ -242,7 +242,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
         Next SubgroupIndex
 
         ' One last UI turn after the loop, since the in-loop call only fires on multiples of 1000.
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
     End Sub
 
 

@@ -63,7 +63,7 @@ Namespace Reporting
                         Parameters.sbarUp(Row) = UpperBand
                     End If
                 End If
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 If Parameters.SecondaryFlag <> 0 Then
                     UpperBand = CenterLine + Parameters.SecondaryMult * SigmaLine
                     LowerBand = CenterLine - Parameters.SecondaryMult * SigmaLine
@@ -77,7 +77,7 @@ Namespace Reporting
                     End If
                 End If
                 ControlChartRules.FitSegmentRegression(Row, Parameters.obscount, Parameters.ChartType, Parameters.RangeChart, Subgroups, Parameters.arbar(Row), Parameters.brbar(Row), _panel)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             Next Row
 
         End Sub
@@ -168,7 +168,7 @@ Namespace Reporting
                 ' observations.
                 For SubgroupIndex = 1 To Parameters.obscount
                     If SubgroupIndex Mod 1000 = 0 Then
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & SubgroupIndex)
                     End If
 
@@ -196,7 +196,7 @@ Namespace Reporting
                     End If
                 Next SubgroupIndex
 
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
             Next Row
         End Sub

@@ -263,7 +263,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
             .MaWidth = CInt(MathHelper.ReadDouble(_cellTypes(18).Values(0)))
             .ShowEwmaR = _cellTypes(52).Values(0)
             .Ewma = MathHelper.ReadDouble(_cellTypes(17).Values(0))
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' EwmaFactor is Ewma/(2-Ewma); e.g. Ewma 0.2 gives 0.2/1.8 = 0.111. It is only set
             ' when either EWMA line is shown, otherwise it keeps the value left by
             ' ResetParameters. An Ewma of exactly 2 gives infinity here rather than an error.
@@ -340,7 +340,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
             ReDim _plotCells(_optionTotal, 1)
             Call CellWriter.ReadCodeList(1, _cellTypes(56).Values(0), _optionLimits, _plotCells)
             Call CellWriter.ReadCodeList(2, _cellTypes(57).Values(0), _optionLimits, _plotCells)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             _transformSize = SpecParser.ReadFirstValue(0, _cellTypes(56).Values(0))
             _cycleCount = SpecParser.ReadFirstValue(0, _cellTypes(57).Values(0))
@@ -406,7 +406,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                 End If
                 _printCopies = CellWriter.CountObservations(_factorsO(_seriesCount).Var.VarNo, _lastRow)
                 If _printCopies > _reportLevel Then _reportLevel = _printCopies
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             Next _seriesCount
 
             ' For subgroup input the maximum found above is discarded. The row count comes from

@@ -24,7 +24,7 @@ Namespace Reporting
 			_heType.TitleRuler = _rulers(6)
 			ReportPrinter.WriteTitleBlock(_heType)
 			ReportPrinter.ApplyTabStops(_rulers(1), _heType)
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			ReportPrinter.ApplyFormatting(_heType, 1, 1)
 			_heType.FirstSectionTitle = 1
 			ReportPrinter.WriteSection(StringTable.GetString(1068349) & _rowLabel, StringTable.GetString(1068349) & _rowLabel, 0, _heType)
@@ -100,7 +100,7 @@ Namespace Reporting
 				If _copyCount = 0 Then
 					_heType.TitleRuler = _rulers(6)
 					ReportPrinter.WriteTitleBlock(_heType)
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					ReportPrinter.ApplyTabStops(_rulers(1), _heType)
 					ReportPrinter.ApplyFormatting(_heType, 1, 1)
 					_heType.FirstSectionTitle = 1
@@ -125,7 +125,7 @@ Namespace Reporting
 							If _copyCount = 0 Then
 								_heType.TitleRuler = _rulers(6)
 								ReportPrinter.WriteTitleBlock(_heType)
-								ProgressReporter.DoEvents2()
+								ProgressReporter.DoEvents()
 								ReportPrinter.ApplyTabStops(_rulers(1), _heType)
 								ReportPrinter.ApplyFormatting(_heType, 1, 1)
 								_chartTitle = StringTable.GetString(987166) & _hiddenIndices(Row) & StringTable.GetString(920361) & _highlightIndices(Row)

@@ -142,7 +142,7 @@ Module Charting
         Next
         Dim atLeast As Integer = 0
         For sample As Integer = 1 To control.MCSamples
-            If sample Mod 200 = 0 Then ProgressReporter.DoEvents2()
+            If sample Mod 200 = 0 Then ProgressReporter.DoEvents()
             For obs As Integer = control.Nobs To 2 Step -1
                 Dim other As Integer = 1 + CInt(Math.Floor(RandomSource.NextRandom() * obs))
                 Dim held As Integer = labels(obs)

@@ -66,7 +66,7 @@ Namespace Reporting
             Next Orientation
         Next Justification
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ' Unequal powers differ by which factor carries which, so every ordered pair is visited.
         For Justification = 1 To OffsetEnd
@@ -125,7 +125,7 @@ Namespace Reporting
                 End If
             Next Orientation
         Next Justification
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         For Justification = 1 To OffsetEnd
             For Orientation = 1 To OffsetEnd
@@ -161,7 +161,7 @@ Namespace Reporting
                 End If
             Next Orientation
         Next Justification
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         For Justification = 1 To OffsetEnd
             For Orientation = 1 To OffsetEnd
@@ -215,7 +215,7 @@ Namespace Reporting
                 End If
             Next Orientation
         Next Justification
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ' FillStyle is the final term count; ZoneIndices has one slot per term plus a spare.
         FillStyle = RowIndex
         ReDim ZoneIndices(FillStyle + 1)

@@ -15,7 +15,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
 	   ' every call. Slot 0 is never used.
 	   ReDim ConfidenceValues(OffsetEnd)
 
-	   ProgressReporter.DoEvents2()
+	   ProgressReporter.DoEvents()
 
        ' FOR ALL SUBPLOTS IN THE CURRENT ROW
        Layout = 0

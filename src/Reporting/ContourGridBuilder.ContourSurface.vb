@@ -17,7 +17,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
         ' 4 predictors give 6 surfaces. BuildContourSurface reads both loop fields directly.
         For HasData = 1 To OffsetEnd
             For IsDirty = HasData + 1 To OffsetEnd
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
                 Call BuildContourSurface()
             Next IsDirty
         Next HasData
@@ -107,7 +107,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
         ScatterPlots(2).PD.N = Revision
         Iteration = 0
 
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
 
         ReDim LeftValues(Revision)
         ReDim RightValues(Revision)
@@ -116,7 +116,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
         For Flags = 0 To Retries - 1
             ' This is the row centre, not its edge. With the numbers above, row 0 sits at 0.25.
             Baseline = Saturation * (Flags + 0.5) + ScatterPlots(2).PD.YMin
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
             For ValueCount = 0 To Timeout - 1
                 Iteration += 1
 
@@ -213,7 +213,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
             For Iteration = 1 To PaperHeight
                 ' Every 1000 rows the code yields to the UI and writes a progress note.
                 If Iteration Mod 1000 = 0 Then
-                    Call ProgressReporter.DoEvents2()
+                    Call ProgressReporter.DoEvents()
                     Call NoteWriter.AppendText(PanelForm.RichTextBox_Notes, StringTable.GetString(1283378) + CStr(Iteration))
                 End If
                 ' Entries equal to -1.7E+308 are skipped, so Dpi counts only the values kept.
@@ -230,7 +230,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
 
         End If
 
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
 
     End Sub
 

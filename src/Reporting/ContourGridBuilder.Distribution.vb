@@ -26,7 +26,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
             ' Yields to the UI and writes a note only every 1000 rows, to keep the notes box from
             ' slowing the pass.
             If Locked Mod 1000 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(PanelForm.RichTextBox_Notes, StringTable.GetString(1283530) & CStr(Locked))
             End If
 
@@ -64,7 +64,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
             End If
         Next
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         FrameIndex = CInt(Weight)
 
         For Justification = 1 To DotSize
@@ -118,7 +118,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
             End If
         Next
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         For Bank = 1 To SortMode
             If ZoneIndices(Bank) > -1 Then

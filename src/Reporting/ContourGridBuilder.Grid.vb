@@ -143,7 +143,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
         HeSeriesData.TitleRuler = Rulers(6)
         ReportPrinter.WriteTitleBlock(HeSeriesData)
         ReportPrinter.ApplyTabStops(Rulers(1), HeSeriesData)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ReportPrinter.ApplyFormatting(HeSeriesData, 1, 1)
         ReportPrinter.WriteCells(_messages(82), 0, HeSeriesData)
         ReportPrinter.SetRulerSixTabStops(Rulers(13), 4, 0.5, 2, 3.4, 4.8, 6, 0, 0, 1, 1, 1, 1, 1, 1, 1)
@@ -171,7 +171,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
             ' Every 1000 records the form is allowed to process events and a progress line with
             ' the record number is added to the notes.
             If Iteration Mod 1000 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(PanelForm.RichTextBox_Notes, StringTable.GetString(1283672) & CStr(Iteration))
             End If
             SampleEnd = SampleEnd + 1

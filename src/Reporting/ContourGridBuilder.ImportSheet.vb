@@ -18,7 +18,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
         CountsPerBin(6) = SpecParser.ReadFirstValue(0, SeriesInfos(7).Values(0))
         Lane = CInt(SeriesInfos(134).Values(0))
         Port = CInt(SeriesInfos(73).Values(0))
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         For Bank = 1 To 21
             ' Each Bank reads its own three-character field of the table string: Bank 1 takes
@@ -99,7 +99,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
         BuildGrid()
         ' BuildGrid reports a failure by setting OffsetStart.
         If Len(OffsetStart) > 0 Then Exit Sub
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ' Path is OffsetEnd + Depth + 1, and the last slot holds Pivot. With 3 variables and 2
         ' ticks, Path is 6.
         Path = 1 + OffsetEnd
@@ -135,9 +135,9 @@ Partial Friend NotInheritable Class ContourGridBuilder
         Next
         ReDim LowerBounds2(OffsetEnd)
         ReDim MinimaValues(OffsetEnd)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         IsHidden = CellWriter.GetCount()
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         IsEnabled = 1 : IsValid = IsHidden
         ' This check stops before the report document is reset.
         If IsHidden < OffsetEnd Then OffsetStart = _messages(28) : Exit Sub

@@ -76,7 +76,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
                 End If
             Next
         Next
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
     End Sub
 
@@ -115,14 +115,14 @@ Partial Friend NotInheritable Class ContourGridBuilder
         Next
 
         RecordRestart()
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         PanX = PanY
         ZoomFactor = PanY
         Iterations = 0
         SampleEnd = 0
         Do
             EvaluateStep()
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' ChannelIndex reaches twice OffsetEnd only when every parameter is fixed or its step
             ' is lost both ways.
             If ChannelIndex = OffsetEnd + OffsetEnd Or ZoomFactor >= PanX Then

@@ -67,7 +67,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
     Private Sub WriteSecondaryTitle()
         HeSeriesData.TitleRuler = Rulers(6)
         ReportPrinter.WriteTitleBlock(HeSeriesData)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ReportPrinter.ApplyTabStops(Rulers(1), HeSeriesData)
         HeSeriesData.Underline = -1
         HeSeriesData.Bold = -1

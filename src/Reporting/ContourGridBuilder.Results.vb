@@ -26,7 +26,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
         For Iteration = 1 To PaperHeight
             'to display progress
             If (Iteration Mod 1000) = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 With MyClass.PanelForm
                     NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(1283561) & Iteration)
                 End With
@@ -78,7 +78,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
                 Next Bank
             End If
         Next Iteration
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         If (Height > 0) Then         'the number of Gradient Columns
             'Set Gradients column names

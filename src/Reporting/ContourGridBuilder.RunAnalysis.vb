@@ -33,7 +33,7 @@ Namespace Reporting
          For Iteration = IsEnabled To IsValid
             ' Every 1000 rows, yield to the UI and log progress.
             If Iteration Mod 1000 = 0 Then
-               ProgressReporter.DoEvents2()
+               ProgressReporter.DoEvents()
                NoteWriter.AppendText(PanelForm.RichTextBox_Notes, StringTable.GetString(1283600) & CStr(Iteration))
             End If
             If FilterEngine.IsRowAllowed(Iteration) Then
@@ -97,7 +97,7 @@ Namespace Reporting
                End If
             End If
          Next Iteration
-         ProgressReporter.DoEvents2()
+         ProgressReporter.DoEvents()
 
          ' Stop when the rows with a response number fewer than Path. OffsetStart then carries the
          ' message.
@@ -133,7 +133,7 @@ Namespace Reporting
 
          For Locked = PaperWidth + 2 To PaperHeight
             If Locked Mod 1000 = 0 Then
-               ProgressReporter.DoEvents2()
+               ProgressReporter.DoEvents()
                NoteWriter.AppendText(PanelForm.RichTextBox_Notes, StringTable.GetString(1283637) & CStr(Locked))
             End If
             Iteration = SelectionFlags(Locked)

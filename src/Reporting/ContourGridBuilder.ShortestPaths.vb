@@ -13,14 +13,14 @@ Partial Friend NotInheritable Class ContourGridBuilder
          EliminateColumn()
       Next
 
-      ProgressReporter.DoEvents2()
+      ProgressReporter.DoEvents()
 
       MarginRight = TransformMatrix(Rows, Columns)
       Sensitivity = CovarianceMatrix(Rows, Columns)
       TickSpacing = SortMode
 l020:
 
-      ProgressReporter.DoEvents2()
+      ProgressReporter.DoEvents()
       CutoffHigh = Ratio
       BinCount = 0
       For Scheme = 1 To SortMode
@@ -205,7 +205,7 @@ l010:
          End If
       Next Scheme
 
-      ProgressReporter.DoEvents2()
+      ProgressReporter.DoEvents()
       For Justification = 1 To DotSize
          For Orientation = Justification To DotSize
             MatrixPrinter.MapToBlockIndex(Justification, Orientation, ShowTitle, _colIndex)
@@ -213,7 +213,7 @@ l010:
             MatrixValues(ShowTitle, _colIndex) = CovarianceMatrix(ShowTitle, _colIndex)
          Next Orientation
       Next Justification
-      ProgressReporter.DoEvents2()
+      ProgressReporter.DoEvents()
 
       ReDim WeightFactors(DotSize)
       WeightFactors(DotSize) = CovarianceMatrix(Rows, Columns)

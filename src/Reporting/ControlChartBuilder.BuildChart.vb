@@ -133,7 +133,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
 				ReDim _isEnabledFlags(Parameters.SubgroupSize)
 				' Every 1000 rows the UI is pumped and progress is written to the notes.
 				If Itel Mod 1000 = 0 Then
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(987197) & Itel)
 				End If
 				CellWriter.ReadSubgroup(Itel, Parameters.SubgroupSize, CellGrid, _isEnabledFlags, _pendingValues, _pageNumber)
@@ -318,7 +318,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
 			ReDim _footerNames(Parameters.Last)
 			For RowIndex = Parameters.First To Parameters.Last
 				If RowIndex Mod 1000 = 0 Then
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & RowIndex)
 				End If
 				' Only rows passing the filter and CheckRow become observations.
@@ -501,7 +501,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
 				End If
 			Next
 		End If
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		' With no values or no observations there is nothing to chart.
 		If Parameters.MaxCount <= 0 Or Parameters.obscount < 1 Then
 			_errorMessage = Captions(117)
@@ -555,7 +555,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
 				' range, then 2 and 3, so the average is 2.5.
 				For _chartIndex = 1 To Parameters.obscount
 					If _chartIndex Mod 1000 = 0 Then
-						ProgressReporter.DoEvents2()
+						ProgressReporter.DoEvents()
 						NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & _chartIndex)
 					End If
 					_pressureLimit = XbarTypes(_chartIndex).xbar
@@ -571,7 +571,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
 						_staticFactor = _pressureLimit
 					End If
 				Next
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				If _activeCount > 0 Then
 					_scaleFactor = _cutoffLoad / _activeCount
 				Else
@@ -678,7 +678,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
 				End If
 			End If
 
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 
 			Scales(CurrentSubgroup, 0) = _momentMatrix(CurrentSubgroup, 0)
 			CenterFactors(CurrentSubgroup, 0) = _massMatrix(CurrentSubgroup, 0)

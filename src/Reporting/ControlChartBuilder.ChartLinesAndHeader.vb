@@ -155,7 +155,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
 		For _tableRow = 1 To Parameters.obscount
 			' Every 1000 rows, yields to the UI and notes progress so long grids stay responsive.
 			If _tableRow Mod 1000 = 0 Then
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(_tableRow))
 			End If
 			' The subgroup mean goes to column 1 and the range or SD to column 2 of the subgroup's

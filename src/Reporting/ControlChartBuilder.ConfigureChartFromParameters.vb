@@ -320,7 +320,7 @@ Namespace Reporting
             Parameters.MaWidth = CInt(MathHelper.ReadDouble(_annotations(18).ParagraphValues(0)))
             Parameters.ShowEwmaR = CInt(_annotations(52).ParagraphValues(0))
             Parameters.Ewma = MathHelper.ReadDouble(_annotations(17).ParagraphValues(0))
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             If ((Parameters.ShowEwmaXbar <> 0) Or (Parameters.ShowEwmaR <> 0)) Then
                 ' EWMA variance factor λ/(2−λ). For example, 0.2 gives 0.2/1.8 ≈ 0.111. When
                 ' neither EWMA plot is shown, EwmaFactor keeps its previous value.
@@ -409,7 +409,7 @@ Namespace Reporting
 
             CellWriter.SetBreakVar(1, _annotations(56).ParagraphValues(0), _cellIndices, _gridIndices)
             CellWriter.SetBreakVar(2, _annotations(57).ParagraphValues(0), _cellIndices, _gridIndices)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             _loadStepCount = SpecParser.ReadFirstValue(0, _annotations(56).ParagraphValues(0))
             _solverIterations = SpecParser.ReadFirstValue(0, _annotations(57).ParagraphValues(0))
 
@@ -475,7 +475,7 @@ Namespace Reporting
                 _markerSize = CellWriter.CountObservations(_shearFactors(_rowCount).Var.VarNo, _lineNumber)
                 If _markerSize > _decimalPlaces Then _decimalPlaces = _markerSize
 
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             Next
             ' For single-column input, the row count is the length of the subgroup or response
             ' column, replacing the maximum found above.

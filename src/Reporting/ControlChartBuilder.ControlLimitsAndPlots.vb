@@ -76,7 +76,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                     Parameters.sbarUp(CurrentSubgroup) = UpperLimit
                 End If
             End If
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' Secondary limits widen the bounds but are not stored in Parameters.
             If Parameters.SecondaryFlag <> 0 Then
                 UpperLimit = CenterLine + Parameters.SecondaryMult * SigmaUpper
@@ -99,7 +99,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
             End If
             ' The X chart passes arbar and brbar here, and the second loop passes axbar and bxbar.
             ControlChartRules.FitSegmentRegression(CurrentSubgroup, Parameters.obscount, Parameters.ChartType, Parameters.RangeChart, XbarTypes, Parameters.arbar(CurrentSubgroup), Parameters.brbar(CurrentSubgroup), _panel)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         Next
     End Sub
 

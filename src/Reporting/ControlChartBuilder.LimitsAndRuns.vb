@@ -23,7 +23,7 @@ Namespace Reporting
          For _chartIndex = 1 To Parameters.obscount
             ' Every 1000 rows, yield to the UI and note the progress.
             If (_chartIndex Mod 1000 = 0) Then
-               ProgressReporter.DoEvents2()
+               ProgressReporter.DoEvents()
                NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & _chartIndex)
             End If
 
@@ -103,7 +103,7 @@ Namespace Reporting
                MathHelper.ClampValue(XbarTypes(_chartIndex).RSecLimits.Lower, _rLowerExtreme, _bearingCapacity)
             End If
          Next _chartIndex
-         ProgressReporter.DoEvents2()
+         ProgressReporter.DoEvents()
       End Sub
 
 
@@ -124,7 +124,7 @@ Namespace Reporting
             Parameters.EwmaFirstFlag = 0 : Parameters.Newma = 0 : Parameters.NewmaR = 0 : Parameters.Nma = 0
             For _chartIndex = 1 To Parameters.obscount
                If (_chartIndex Mod 1000 = 0) Then
-                  ProgressReporter.DoEvents2()
+                  ProgressReporter.DoEvents()
                   NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & _chartIndex)
                End If
                ' Every subgroup pass scans all rows, so the work is subgroups × rows.
@@ -145,7 +145,7 @@ Namespace Reporting
                   If (XbarTypes(_chartIndex).Rruns <> 0) Then Parameters.NumExceptions += 1
                End If
             Next _chartIndex
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
          Next CurrentSubgroup
       End Sub
 

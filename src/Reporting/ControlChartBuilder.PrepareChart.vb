@@ -32,7 +32,7 @@ Namespace Reporting
             Document.TitleRuler = Rulers(6)
             ReportPrinter.WriteTitleBlock(Document)
             ReportPrinter.ApplyTabStops(Rulers(1), Document)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ReportPrinter.ApplyFormatting(Document, 1, 1)
             Document.FirstSectionTitle = 1
             ReportPrinter.WriteSection(StringTable.GetString(1083066) & Unit, StringTable.GetString(1083066) & Unit, 0, Document)
@@ -92,7 +92,7 @@ Namespace Reporting
             ' RangeChart choice as Label.
             ReportPrinter.WriteCells(Label, 0, LowLimit, Alignment, UpLimit, Alignment, Document)
             ReportPrinter.WriteBlankLine(Document)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ReportPrinter.ApplyTabStops(Rulers(11), Document)
             ReportPrinter.ApplyFormatting(Document, 1, 1)

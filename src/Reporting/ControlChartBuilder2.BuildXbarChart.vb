@@ -256,7 +256,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
         _chartParams.MaWidth = CInt(MathHelper.ReadDouble(Items(18).Values(0)))
         _chartParams.ShowEwmaR = CInt(Items(52).Values(0))
         _chartParams.Ewma = MathHelper.ReadDouble(Items(17).Values(0))
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ' EwmaFactor = λ / (2 − λ), the variance factor used for EWMA limits. For example, λ = 0.2
         ' gives 0.2 / 1.8 ≈ 0.111. It is set only when an EWMA plot of the means or ranges is
         ' requested.
@@ -324,7 +324,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
         ReDim IndexGrid(Total, 1)
         CellWriter.ParseGroupList(1, Items(56).Values(0), Groups, IndexGrid)
         CellWriter.ParseGroupList(2, Items(57).Values(0), Groups, IndexGrid)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         Revision = SpecParser.ReadFirstValue(0, Items(56).Values(0))
         [Variant] = SpecParser.ReadFirstValue(0, Items(57).Values(0))
         LayerCount = 0
@@ -396,7 +396,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
             If SelectedIndex > PrintWidth Then
                 PrintWidth = SelectedIndex
             End If
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         Next
         If _chartParams.InputType = 0 Then
             If _chartParams.SubgroupType = 0 Then

@@ -74,7 +74,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
                     _chartParams.sbarUp(Phase) = Skew
                 End If
             End If
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ' Start of Secondary Sigma chart
             If _chartParams.SecondaryFlag <> 0 Then
@@ -103,7 +103,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 
             ' Runs for every row, even when PrimaryMult is 0.
             ControlChartRules.FitSegmentRegression(Phase, _chartParams.obscount, _chartParams.ChartType, _chartParams.RangeChart, XbarTypes, _chartParams.arbar(Phase), _chartParams.brbar(Phase), _panel)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         Next
 
     End Sub

@@ -19,7 +19,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 		For TrialCount = 1 To _chartParams.obscount
 			If TrialCount Mod 1000 = 0 Then
 				
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				With _panel
 					NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(570922) & TrialCount)
 				End With
@@ -107,7 +107,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 				End If
 			End If
 		Next TrialCount
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		
 	End Sub
 	
@@ -133,7 +133,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 			_chartParams.Nma = 0
 			For TrialCount = 1 To _chartParams.obscount
 				If TrialCount Mod 1000 = 0 Then
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					With _panel
 						NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(570922) & TrialCount)
 					End With
@@ -157,7 +157,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 					End If
 				End If
 			Next TrialCount
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			
 		Next Phase
 		

@@ -137,7 +137,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
             For r = 1 To Mode
                 ReDim Flags(_chartParams.SubgroupSize)
                 If r Mod 1000 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(1082912) & r)
                 End If
                 CellWriter.ReadSubgroup(r, _chartParams.SubgroupSize, Matrix, Flags, Results, MinColumns)
@@ -314,7 +314,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
             ReDim _pointNotes(_chartParams.Last)
             For [Option] = _chartParams.First To _chartParams.Last
                 If [Option] Mod 1000 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & [Option])
                 End If
                 If FilterEngine.IsRowAllowed([Option]) Then
@@ -510,7 +510,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
             Next
         End If
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ' No usable subgroup: stop before the constants and the divisions below.
         If _chartParams.MaxCount <= 0 Or _chartParams.obscount < 1 Then
             _errorMessage = Categories(117)
@@ -567,7 +567,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 
                 For TrialCount = 1 To _chartParams.obscount
                     If TrialCount Mod 1000 = 0 Then
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & TrialCount)
                     End If
                     If XbarTypes(TrialCount).Segment = Phase Then
@@ -583,7 +583,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
                         If Amplitude <> -1.7E+308 Then ScaleY = Amplitude
                     End If
                 Next
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 If Iterations > 0 Then
                     Values(Phase) = Residual / Iterations
                 Else
@@ -691,7 +691,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
                     End Select
                 End If
             End If
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' The G, A, D and K grids are copies of H, _correlationMatrix, E and J for all four
             ' columns. After this point the loop changes only the H copy, so the copies keep the
             ' pre-conversion values.

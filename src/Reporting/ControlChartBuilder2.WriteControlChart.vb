@@ -30,7 +30,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 		ReportPrinter.WriteTitleBlock(HeadingInfo)
 		ReportPrinter.ApplyTabStops(_rulers(1), HeadingInfo)
 
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 		ReportPrinter.ApplyFormatting(HeadingInfo, 1, 1)
 
@@ -125,7 +125,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 		ReportPrinter.WriteCells(StringTable.GetString(1083041), 0, Lower, IterationCount, Upper, IterationCount, HeadingInfo)
 		ReportPrinter.WriteBlankLine(HeadingInfo)
 
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 		ReportPrinter.ApplyTabStops(_rulers(11), HeadingInfo)
 

@@ -50,7 +50,7 @@ Namespace Reporting
         ' ComputeMeanLimits needs.
         HypothesisTests.ComputeRankMoments(MeanResults.N, SortedValues, MeanResults.Mean, NormTestC.MaxMoments, SumValues, ValuesC, Panel)
         ' This yields to the UI so the panel stays responsive between the longer steps.
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         MeanResults.SumSquares = SumValues(2)
         HypothesisTests.ComputeMeanLimits(MeanResults)
 

@@ -104,7 +104,7 @@ Namespace Reporting
             End With
 
             ReportPrinter.ResetDocument(HeTestResult)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             Columns = 0
 
@@ -115,7 +115,7 @@ Namespace Reporting
                     CachedResult = ReportSettings.DefaultValue
 
                     ComputeRowStatistics()
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     ComputeStatistics()
                     WriteReport()
 
@@ -187,7 +187,7 @@ RecErrMess:
                 ' Notes and events are refreshed only every 1000 rows, for example at 1000 and
                 ' 2000, to keep the scan fast.
                 If Scale Mod 1000 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     With Panel
                         NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(570922) & CStr(Scale))
                     End With
@@ -207,7 +207,7 @@ RecErrMess:
                 End If
             Next Scale
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
         End Sub
 

@@ -6,7 +6,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
         ReportPrinter.WriteTitleBlock(_heightData)
         ReportPrinter.ApplyTabStops(_rulers(1), _heightData)
         ReportSettings.PageLayout.OutputWidth = 12
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ReportPrinter.ApplyFormatting(_heightData, 1, 1)
         _heightData.FirstSectionTitle = 1
         ReportPrinter.WriteSection(_captions(139) & _groupLabel, _captions(139) & _groupLabel, 0, _heightData)
@@ -166,7 +166,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
             _webThickness = 0
             _flangeWidth = 0
         End If
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ReDim _cellValues(9)
         ' In the totals row, observed and expected both equal capcount. Their difference is
         ' therefore 0, the percentages are 100 and 100, and the last column carries the chi-square

@@ -115,7 +115,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
 					' Every 1000 observations, yields to the UI and writes progress to the notes
 					' pane.
 					If _currentIndex Mod 1000 = 0 Then
-						ProgressReporter.DoEvents2()
+						ProgressReporter.DoEvents()
 						NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(570922) & CStr(_currentIndex))
 					End If
 
@@ -158,7 +158,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
 				For _currentIndex = 1 To _chartParams.obscount
 
 					If _currentIndex Mod 1000 = 0 Then
-						ProgressReporter.DoEvents2()
+						ProgressReporter.DoEvents()
 						NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(570922) & CStr(_currentIndex))
 					End If
 
@@ -203,7 +203,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
 				_rotationMatrix(_currentSubgroup, _rawDataIndex) = _meanValue
 			Next _rawDataIndex
 
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 
 			If _ppCount > 0 Then
 				_gridStep = _gridStep / _ppCount
@@ -228,7 +228,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
 				_forceTable(_currentSubgroup, 1) = 0
 			End If
 
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 
 			' Turns the average SD and the average range into sigma estimates. For example, an
 			' average range of 6 divided by a constant of 3 gives 2.
@@ -237,13 +237,13 @@ Partial Friend NotInheritable Class ControlChartCalculator2
 
 		Next _plotPointCount
 
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 		For _rawDataIndex = 1 To 3
 			_rotationMatrix(_currentSubgroup, _rawDataIndex) = _meanValue
 		Next _rawDataIndex
 
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		' With single observations, sigma is re-estimated from the raw values that lie inside the
 		' limits.
 		If _chartParams.MaxCount = 1 Then
@@ -260,7 +260,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
 
 				For _currentIndex = 1 To _chartParams.obscount
 					If _currentIndex Mod 1000 = 0 Then
-						ProgressReporter.DoEvents2()
+						ProgressReporter.DoEvents()
 						NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(570922) & CStr(_currentIndex))
 					End If
 
@@ -280,7 +280,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
 					End If
 				Next _currentIndex
 
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 
 				If _plotXValues(_currentSubgroup) > 0 Then
 					_plotZValues(_currentSubgroup) = _plotZValues(_currentSubgroup) / _plotXValues(_currentSubgroup)
@@ -316,7 +316,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
 			_fixedMeanValues(_currentSubgroup, _rawDataIndex) = _rotationMatrix(_currentSubgroup, _rawDataIndex)
 			_centerMatrix(_currentSubgroup, _rawDataIndex) = _eigenVectors(_currentSubgroup, _rawDataIndex)
 		Next _rawDataIndex
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 	End Sub
 #End Region

@@ -132,7 +132,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
             _flagArray = New Boolean(_chartParams.SubgroupSize) {}
             ' Every 1000 rows the code yields to the UI and writes a progress note.
             If i Mod 1000 = 0 Then
-               Call ProgressReporter.DoEvents2()
+               Call ProgressReporter.DoEvents()
                NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(987197) & CStr(i))
             End If
             Call CellWriter.ReadSubgroupRecord(i, _chartParams.SubgroupSize, _table, _flagArray, _blockLabels, _envelopeCount)
@@ -308,7 +308,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
          _columnNames = New String(_chartParams.Last) {}
          For _currentRow = _chartParams.First To _chartParams.Last
             If _currentRow Mod 1000 = 0 Then
-               Call ProgressReporter.DoEvents2()
+               Call ProgressReporter.DoEvents()
                NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(570922) & CStr(_currentRow))
             End If
             ' A row must pass both the filter engine and the inclusion test.
@@ -489,7 +489,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
 
       End If
 #End Region ' Missing segments
-      Call ProgressReporter.DoEvents2()
+      Call ProgressReporter.DoEvents()
       ' Nothing is charted when no row was kept or no row had a reading.
       If _chartParams.MaxCount <= 0 Or _chartParams.obscount < 1 Then _errorMessage = _captions(117) : Exit Sub
       ' _xbarPoints is trimmed to the rows actually kept.
@@ -531,7 +531,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
             _plotMaxX = -1.7E+308
             For _currentIndex = 1 To _chartParams.obscount
                If _currentIndex Mod 1000 = 0 Then
-                  Call ProgressReporter.DoEvents2()
+                  Call ProgressReporter.DoEvents()
                   NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(570922) & CStr(_currentIndex))
                End If
                _levelValue = _xbarPoints(_currentIndex).xbar
@@ -547,7 +547,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                   _plotMaxX = _levelValue
                End If
             Next
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
             If _iterationCount > 0 Then
                _capacityRatio = _scaleFactor / _iterationCount
             Else
@@ -649,7 +649,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                End If
             End If
          End If
-         Call ProgressReporter.DoEvents2()
+         Call ProgressReporter.DoEvents()
          _auxiliaryValues(_currentSubgroup, 0) = _strainTable(_currentSubgroup, 0)
          _centerMatrix(_currentSubgroup, 0) = _massMatrix(_currentSubgroup, 0)
          _altCenterMatrix(_currentSubgroup, 0) = _gridDeltas(_currentSubgroup, 0)

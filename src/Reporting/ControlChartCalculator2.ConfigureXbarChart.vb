@@ -283,7 +283,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
         _chartParams.MaWidth = MathHelper.ReadDouble(_chartFields(18).Values(0))
         _chartParams.ShowEwmaR = _chartFields(52).Values(0)
         _chartParams.Ewma = MathHelper.ReadDouble(_chartFields(17).Values(0))
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ' The EWMA factor is Ewma / (2 - Ewma); for example, 0.2 gives 0.2 / 1.8 ≈ 0.1111. It is
         ' computed only when either EWMA chart is shown; otherwise the previous EwmaFactor stays.
         ' An Ewma of 2 makes the divisor zero, and Double division then yields infinity rather
@@ -374,7 +374,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
         ReDim _scatterIndexTable(_sortKey, 1)
         CellWriter.ReadTimePeriods(1, _chartFields(56).Values(0), _groupIndices, _scatterIndexTable)
         CellWriter.ReadTimePeriods(2, _chartFields(57).Values(0), _groupIndices, _scatterIndexTable)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         'Set up the time period start and end
         _blockCount = SpecParser.ReadFirstValue(0, _chartFields(56).Values(0))
@@ -446,7 +446,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
             End If
             _printFlag = CellWriter.CountObservations(_derivedFactors(_rawDataIndex).Var.VarNo, _checkCount)
             If _printFlag > _printPageCount Then _printPageCount = _printFlag
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         Next
         ' For input type 0, the row count is taken from the subgroup variable, or from the
         ' response variable when subgroup size is fixed. This replaces the maximum found above.

@@ -40,7 +40,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                     ' Every 1000 points the UI is serviced and the count is logged, so long runs
                     ' stay responsive.
                     If (_currentIndex Mod 1000 = 0) Then
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(570922) & _currentIndex)
                     End If
                     ' Math.Abs lets points with a negative segment number still count in that
@@ -103,7 +103,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                         End If
                     End If
                 Next
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
         Next
     End Sub
@@ -120,7 +120,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
         _groupIndices(1) = 1
         For _plotGridCount = 1 To _chartParams.obscount
             If (_plotGridCount Mod 1000 = 0) Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(570922) & _plotGridCount)
             End If
             CellWriter.ConvertValue(_xbarPoints(_plotGridCount).xbar, 1, 1, _xbarPoints(_plotGridCount).Row, _groupIndices, _scatterIndexTable)
@@ -159,7 +159,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
         _eigenValueMax = -_eigenValueMin
         For _currentIndex = 1 To _chartParams.obscount
             If (_currentIndex Mod 1000 = 0) Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(570922) & _currentIndex)
             End If
 
@@ -247,7 +247,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
             End If
 
         Next
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
     End Sub
 

@@ -116,7 +116,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
 
             End If
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ' Secondary limits use _frequencyMin and only widen the axis range. They are not
             ' stored.
@@ -142,7 +142,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
             End If
 
             ControlChartRules.FitSegmentRegression(_currentSubgroup, _chartParams.obscount, _chartParams.ChartType, _chartParams.RangeChart, _xbarPoints, _chartParams.arbar(_currentSubgroup), _chartParams.brbar(_currentSubgroup), _panelForm)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         Next _currentSubgroup
 
     End Sub

@@ -31,7 +31,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                 ' Every 1000th point yields to the UI and posts the point number, so long runs
                 ' stay responsive.
                 If _currentIndex Mod 1000 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(570922) & _currentIndex)
                 End If
                 If _xbarPoints(_currentIndex).Segment = _currentSubgroup Then
@@ -102,7 +102,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
             If _qcRecordCount >= 8 Then
                 Sampler.AndersonDarling(_qcRecordCount, _blockValues, 2, _sectionWidthA, _sectionWidthB, _plotCount)
             End If
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             If _chartParams.capcount(_currentSubgroup) > 0 Then
                 ' Counts become percentages of the values used. For example, 3 of 60 above USL
                 ' gives 5.
@@ -135,7 +135,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                 _chartParams.bin(_currentSubgroup, 1).Upper = _chartParams.bin(_currentSubgroup, 2).Lower
                 _chartParams.bin(_currentSubgroup, 7).Lower = _chartParams.bin(_currentSubgroup, 6).Upper
             End If
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             If _chartParams.Sigma(_currentSubgroup) > 0 Then
                 ' In a single-line If, the statement after the colon also depends on the flag.
                 ' With mean 10, sigma 1 and LSL 7, z is -3 and cpk1 is 1.
@@ -189,7 +189,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                     End If
                 End If
             End If
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         Next _currentSubgroup
     End Sub
 

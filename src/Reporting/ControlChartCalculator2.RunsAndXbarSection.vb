@@ -46,7 +46,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                 ' 1000, 2000 and 3000.
                 If _currentIndex Mod 1000 = 0 Then
 
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
 
                     NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(570922) & CStr(_currentIndex))
 
@@ -88,7 +88,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                     End If
                 End If
             Next
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         Next
 
     End Sub
@@ -116,7 +116,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
         _heightData.TitleRuler = _rulers(6)
         ReportPrinter.WriteTitleBlock(_heightData)
         ReportPrinter.ApplyTabStops(_rulers(1), _heightData)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ReportPrinter.ApplyFormatting(_heightData, 1, 1)
 
         _heightData.FirstSectionTitle = 1

@@ -15,7 +15,7 @@ Partial Module ControlChartRules
       If parms.NumExceptions = 0 Then
          he.TitleRuler = rulers(6)
          ReportPrinter.WriteTitleBlock(he)
-         ProgressReporter.DoEvents2()
+         ProgressReporter.DoEvents()
          ReportPrinter.ApplyTabStops(rulers(1), he)
          ReportPrinter.ApplyFormatting(he, 1, 1)
          he.FirstSectionTitle = 1
@@ -35,7 +35,7 @@ Partial Module ControlChartRules
                If written = 0 Then
                   he.TitleRuler = rulers(6)
                   ReportPrinter.WriteTitleBlock(he)
-                  ProgressReporter.DoEvents2()
+                  ProgressReporter.DoEvents()
                   ReportPrinter.ApplyTabStops(rulers(1), he)
                   ReportPrinter.ApplyFormatting(he, 1, 1)
                   Dim title As String = labels(28) & StringTable.GetString(987166) & firstRow & StringTable.GetString(920361) & lastRow

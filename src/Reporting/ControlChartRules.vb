@@ -91,7 +91,7 @@ Module ControlChartRules
       For idx = 1 To rowCount
          ' Every 1000 rows the UI gets a chance to run and a progress note is appended.
          If idx Mod 1000 = 0 Then
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             NoteWriter.AppendText(panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(idx))
          End If
          If xbars(idx).Segment = segment Then
@@ -123,12 +123,12 @@ Module ControlChartRules
          slope = 0
          Exit Sub
       End If
-      ProgressReporter.DoEvents2()
+      ProgressReporter.DoEvents()
       rowMean = rowMean / pointCount
       valueMean = valueMean / pointCount
       For idx = 1 To rowCount
          If idx Mod 1000 = 0 Then
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             NoteWriter.AppendText(panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(idx))
          End If
          If xbars(idx).Segment = segment Then
@@ -151,7 +151,7 @@ Module ControlChartRules
             End If
          End If
       Next idx
-      ProgressReporter.DoEvents2()
+      ProgressReporter.DoEvents()
       'calculate slope and intercept coefficients
       If sxx > 0 Then
          ' Least squares fit. For rows 1, 2, 3 with values 2, 4, 6: rowMean 2, valueMean 4, sxx 2,

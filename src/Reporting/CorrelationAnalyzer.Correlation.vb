@@ -39,7 +39,7 @@ Namespace Reporting
 
 			For CurrentRow = StartRow To EndRow
 				If CurrentRow Mod 1000 = 0 Then
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(570922) & CurrentRow)
 				End If
 				If FilterEngine.IsRowAllowed(CurrentRow) Then
@@ -68,7 +68,7 @@ Namespace Reporting
 					End If
 				End If
 			Next
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 
 			GroupTwo.N = GroupOne.N
 			PooledStats.N = GroupOne.N
@@ -117,9 +117,9 @@ Namespace Reporting
 
 				ReDim Preserve YSorted(CInt(GroupTwo.N))
 
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				ArraySorter.Sort(CInt(GroupTwo.N), YSorted)
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 
 				' The difference mean is finished here rather than in ComputeCorrelation, so it
 				' must be divided exactly once, after that loop.
@@ -127,7 +127,7 @@ Namespace Reporting
 				ReDim Preserve Deviations(CInt(PooledStats.N))
 
 				ArraySorter.Sort(CInt(PooledStats.N), Deviations)
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 
 			End If
 
@@ -218,7 +218,7 @@ Namespace Reporting
 			If Rows <> 0 Then
 
 				PlotRenderer.CreateHistogram("", ReportSections(24).ParagraphValues(0), CInt(ReportSections(25).ParagraphValues(0)), ReportSections(24).Decimals, Rank, XLabels, CInt(PooledStats.N), Deviations, StringTable.GetString(39112), StringTable.GetString(808044), _panelForm)
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 
 			End If
 
@@ -226,7 +226,7 @@ Namespace Reporting
 
 				YVariable = XVariable
 				PlotRenderer.CreateProbPlot(ReportSections(28), ReportSections(29), RunningCount, Rank, XLabels, PooledStats.N, Deviations, StringTable.GetString(808044), _panelForm, 1, 0)
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 
 			End If
 
@@ -234,13 +234,13 @@ Namespace Reporting
 
 				scatterOption = CInt(ReportSections(36).ParagraphValues(0))
 				IndexHelper.CreateScatterPlot(PlotBuilder, Rank, XLabels, ReportSections(35), scatterOption, YRawValues, XRawValues, Deviations, RowIndexes, SectionNames, YStatisticsText, XStatisticsText, "", VariableNames, _panelForm)
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 
 			End If
 
 			If Width <> 0 Then
 				BuildPlot()
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 			End If
 
 		End Sub

@@ -241,7 +241,7 @@ Namespace Reporting
             Caption = Format(MaxValue, StringTable.GetString(118566))
             NoteWriter.AppendText(_panelForm.RichTextBox_Notes, ReportSettings.MessageTexts(65))
             ReportPrinter.ResetDocument(HeStatistic)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             TickCount = 0
             ' Both variable lists must be non-empty. Otherwise the matching warning text is chosen
             ' and the run stops before any analysis.
@@ -259,9 +259,9 @@ Namespace Reporting
                         ' than the previous pair's value.
                         Tag = ReportSettings.MissingValue
                         ComputeCorrelation()
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         RunAnalysis()
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         WriteResults()
                         ' A page break is forced only between pairs, so no break follows the last
                         ' one. The page counter is reset after each break.
@@ -270,7 +270,7 @@ Namespace Reporting
                             ReportPrinter.InsertPageBreakIfNeeded(HeStatistic)
                             ReportSettings.PageLayout.CurrentPage = 0
                         End If
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                     Next ItemIndex
                 Else
                     ReportText = StringTable.GetString(1121359)

@@ -410,7 +410,7 @@ ReadCurveOption:
 
 			' Section 11 is always written, and the sections below depend on their flags.
 			CrossProducts.WriteReport(11, DefaultPointStyle, Axes, GridCells, FooterText, HeaderStyle, Rulers)
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			NoteWriter.AppendText(OwnerPanel.RichTextBox_Notes, StringTable.GetString(1248552))
 
 			If DefaultPointStyle.ShowReport100 > 0 Then

@@ -25,7 +25,7 @@ Partial Friend NotInheritable Class CorrelationCalculator
 
         For FirstColumn = 1 To DefaultPointStyle.RowCount
 
-            If FirstColumn Mod 50 = 0 Then ProgressReporter.DoEvents2()
+            If FirstColumn Mod 50 = 0 Then ProgressReporter.DoEvents()
             'Deleted rows
             If Not FilterEngine.IsRowAllowed(FirstColumn) Then Continue For
 

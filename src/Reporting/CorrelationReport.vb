@@ -145,7 +145,7 @@ Namespace Reporting
                 errorMessage = Title(2)
                 GoTo FatalError
             End If
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             'Obtain frequency variable
             freqVariable = SpecParser.ReadFirstValue(0, options(2).DataA(0))
             CellWriter.ReadVariables(options(2).DataA(0), 0, 0, freqCount, freqFactors)
@@ -189,7 +189,7 @@ Namespace Reporting
             ReportPrinter.ResetDocument(he)
             SetRulers()
             SetPageTitles()
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ComputeStatistics()
             If Len(errorMessage) > 0 Then
                 GoTo FatalError
@@ -230,7 +230,7 @@ FatalError:
             'First pass: means and list of unique values.
             For counter = 1 To rowLimit
                 If counter Mod 100 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
                 If FilterEngine.IsRowAllowed(counter) Then
                     CellWriter.ReadRecord(counter, varCount, variables, rawValues, rowMissing)
@@ -290,7 +290,7 @@ FatalError:
             ' Sorted so the tables and item details list values in ascending order and cumulative
             ' percentages build up from the lowest value.
             ArraySorter.SortValues(uniqueCount, valueList)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ReDim uniqueValues(uniqueCount)
             For valueLoop = 1 To uniqueCount
                 uniqueValues(valueLoop) = valueList(valueLoop)
@@ -301,7 +301,7 @@ FatalError:
             'Second pass: sums of squares and cross products, value counts.
             For counter = 1 To rowLimit
                 If counter Mod 50 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
                 If FilterEngine.IsRowAllowed(counter) Then
                     CellWriter.ReadRecord(counter, varCount, variables, rawValues, rowMissing)
@@ -375,7 +375,7 @@ FatalError:
                     covariances(colIndex, itemRow) = covariances(itemRow, colIndex)
                 Next
             Next
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             'Standardized and Cronbach's alpha
             standardizedAlpha = itemCountD / (itemCountD - 1) * (1 - itemCountD / sumCorrelation)
             ' sumVariance + sumCovariance is the sum of squares of the total score. Both sums are
@@ -398,7 +398,7 @@ FatalError:
                 Next
                 vif(loopIndex) = vif(loopIndex) * covariances(loopIndex, loopIndex)
             Next
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             Array.Clear(eigenVectors, 0, eigenVectors.Length)
         End Sub
 
@@ -420,7 +420,7 @@ FatalError:
 
         Private Sub PrintMatrixReport()
             MatrixPrinter.ResetPrintType(matPrint)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             matPrint.Page = he.Ptt
             If matrixType = 1 Then
                 ReportPrinter.AddSectionEntry(7, 7, sectionCount, sectionList)
@@ -472,7 +472,7 @@ FatalError:
         End Sub
 
         Private Sub PrintReliabilityReport()
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ReportPrinter.AddSectionEntry(13, 13, sectionCount, sectionList)
             ReportSettings.PageLayout.OutputWidth = numItems + 3
             ' One row per item plus a final row for the whole scale.
@@ -486,7 +486,7 @@ FatalError:
             he.FirstSectionTitle = 1
             For itemIndex = 1 To rowCount
                 If needHeader = 1 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     he.TitleRuler = rulers(4)
                     ReportPrinter.WriteTitleBlock(he)
                     ReportPrinter.ApplyTabStops(rulers(1), he)
@@ -631,7 +631,7 @@ FatalError:
                     If needHeader = 1 Then
                         ReportSettings.PageLayout.OutputWidth = 20
                         he.TitleRuler = rulers(4)
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         ReportPrinter.WriteTitleBlock(he)
                         ReportPrinter.ApplyTabStops(rulers(1), he)
                         ReportPrinter.ApplyFormatting(he, 1, 1)
@@ -691,7 +691,7 @@ FatalError:
 
         Private Sub PrintItemDetail()
             ReportPrinter.AddSectionEntry(29, 29, sectionCount, sectionList)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             For loopIndex = 1 To numItems
                 needHeader = 1
                 cumulativeCount = 0
@@ -738,7 +738,7 @@ FatalError:
                 ReportPrinter.WriteCells(Title(9), 0, ValueFormatter.FormatValue(valueCounts(loopIndex, 0), StringTable.GetString(920134)), 0, he)
                 ReportPrinter.WriteBlankLine(he)
             Next
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         End Sub
 
         ''' <summary>

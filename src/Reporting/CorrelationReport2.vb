@@ -610,7 +610,7 @@ L1:     Cursor.Current = Cursors.Default
                 End If
             Next varB
         Next varA
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         itemCount = totalVars
         If corrSum <> 0.0# Then
@@ -669,7 +669,7 @@ L1:     Cursor.Current = Cursors.Default
     Private Sub ComputePartialCorrelations()
         For rowIndex = numControlVars To 1 Step -1
             lastPartialVar = numVars + rowIndex - 1
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             For varA = 1 To lastPartialVar
                 MatrixPrinter.MapToBlockIndex(varA, rowIndex + numVars, akRow, akCol)
                 For varB = varA To lastPartialVar

@@ -235,7 +235,7 @@ Module CoxRegressionMethods
             For row = 1 To project.NumRows
 
                 ' Lets the form process messages every 100 rows during long fits.
-                If row Mod 100 = 0 Then ProgressReporter.DoEvents2()
+                If row Mod 100 = 0 Then ProgressReporter.DoEvents()
                 With rows(row)
                     'Given the current B values compute exp(XB)
                     .Xb = 0

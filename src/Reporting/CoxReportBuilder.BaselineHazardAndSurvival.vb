@@ -22,8 +22,8 @@ Partial Friend NotInheritable Class CoxReportBuilder
 
         For _rowIndex = 1 To _analysis.RowCount
 
-            ' Calls ProgressReporter.DoEvents2 on every 10th row rather than on every row.
-            If (_rowIndex Mod 10) = 0 Then ProgressReporter.DoEvents2()
+            ' Calls ProgressReporter.DoEvents on every 10th row rather than on every row.
+            If (_rowIndex Mod 10) = 0 Then ProgressReporter.DoEvents()
 
             ' When UseDataOrder is 1, rows print in file order. Otherwise the Order field of the
             ' record at position _rowIndex picks which record prints, so each Order value must be
@@ -37,7 +37,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
             'Write the Tables
             If _lineCount = 0 Then
                 _document.TitleRuler = _rulers(9)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 ReportPrinter.WriteTitleBlock(_document)
                 ReportPrinter.ApplyTabStops(_rulers(9), _document)
                 ReportPrinter.ApplyFormatting(_document, 1, 1)
@@ -123,7 +123,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
 
         For _rowIndex2 = 1 To _analysis.RowCount
 
-            If (_rowIndex2 Mod 50) = 0 Then ProgressReporter.DoEvents2()
+            If (_rowIndex2 Mod 50) = 0 Then ProgressReporter.DoEvents()
 
             ' The cells are cleared for each record. Any value skipped below therefore prints as
             ' an empty cell.

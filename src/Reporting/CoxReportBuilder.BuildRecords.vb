@@ -42,7 +42,7 @@ Namespace Reporting
             For _rowIndex2 = 1 To _decimalDigits
                 ' Every 20th row yields to the UI and appends a progress note.
                 If _rowIndex2 Mod 20 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(920181) & CStr(_rowIndex2))
                 End If
                 If FilterEngine.IsRowAllowed(_rowIndex2) Then
@@ -176,7 +176,7 @@ Namespace Reporting
                     _analysis.RowsFiltered = _analysis.RowsFiltered + 1
                 End If
             Next
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' Stops before any model building when no row was kept or all kept weight is zero.
             If _analysis.N1 <= 0 Or _analysis.TotalWeight <= 0.0# Then
                 _analysis.ErrorMessage = StringTable.GetString(949624)

@@ -21,7 +21,7 @@ Namespace Reporting
             For _rowIndex = 1 To _analysis.RowCount
                 ' Yields to the UI every 10 rows so the form stays responsive during long reports.
                 If _rowIndex Mod 10 = 0 Then
-                    Call ProgressReporter.DoEvents2()
+                    Call ProgressReporter.DoEvents()
                 End If
                 If _analysis.SelectionMode = 1 Then
                     _rowIndex2 = _rowIndex

@@ -18,7 +18,7 @@ Namespace Reporting
 				If _lineCount = 0 Then
 					_document.TitleRuler = _rulers(1)
 					ReportPrinter.WriteTitleBlock(_document)
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					ReportPrinter.ApplyTabStops(_rulers(1), _document)
 					ReportPrinter.ApplyFormatting(_document, 1, 1)
 					ReportPrinter.WriteTitle2(StringTable.GetString(865220), 0, _document)

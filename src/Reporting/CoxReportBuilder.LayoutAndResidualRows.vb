@@ -120,7 +120,7 @@ NextVariable:
                 ' The UI is yielded to every 50 observations to keep it responsive during long
                 ' writes.
                 If (_labelIndex Mod 50) = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
 
                 With _records(_labelIndex)

@@ -323,7 +323,7 @@ Namespace Reporting
                 GoTo VarError
             End If
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ReportPrinter.ResetDocument(_document)
 
@@ -337,7 +337,7 @@ Namespace Reporting
 
             InitializeRulers()
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(852774))
             BuildRecords()

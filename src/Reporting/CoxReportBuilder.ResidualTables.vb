@@ -31,8 +31,8 @@ Partial Friend NotInheritable Class CoxReportBuilder
         ' The loop is 1-based, so _records needs at least RowCount + 1 elements. With RowCount 0
         ' no heading is written, only the closing blank line.
         For _rowIndex = 1 To _analysis.RowCount
-            ' DoEvents2 runs only on rows 10, 20, 30 and so on, so a 25-row table calls it twice.
-            If (_rowIndex Mod 10 = 0) Then ProgressReporter.DoEvents2()
+            ' DoEvents runs only on rows 10, 20, 30 and so on, so a 25-row table calls it twice.
+            If (_rowIndex Mod 10 = 0) Then ProgressReporter.DoEvents()
             If (_analysis.ReportOrder = 1) Then
                 _rowIndex2 = _rowIndex
             Else
@@ -123,7 +123,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
         _lineCount = 0
         _document.FirstSectionTitle = 1
         For _rowIndex = 1 To _analysis.RowCount
-            If (_rowIndex Mod 10 = 0) Then ProgressReporter.DoEvents2()
+            If (_rowIndex Mod 10 = 0) Then ProgressReporter.DoEvents()
             If (_analysis.ReportOrder = 1) Then
                 _rowIndex2 = _rowIndex
             Else

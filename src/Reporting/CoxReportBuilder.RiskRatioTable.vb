@@ -32,7 +32,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
             _document.TitleRuler = _rulers(1)
 
             Call ReportPrinter.WriteTitleBlock(_document)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             Call ReportPrinter.ApplyTabStops(_rulers(1), _document)
             Call ReportPrinter.ApplyFormatting(_document, 1, 1)
 

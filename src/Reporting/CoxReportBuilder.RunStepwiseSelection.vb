@@ -13,7 +13,7 @@ Namespace Reporting
                 _model.NumActiveXs = _analysis.DataSet.NumXs
                 If _gridColumns Then
                     For _termIndex = 1 To _analysis.DataSet.NumTerms
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         ' Each term's Xs are dropped from a clone, so _model keeps all Xs for the
                         ' full fit below.
                         _secondaryCoxModel = CType(_model.Clone, Cox.CoxModelType)

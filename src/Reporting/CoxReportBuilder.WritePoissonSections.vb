@@ -23,7 +23,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
 
                 _document.TitleRuler = _rulers(1)
                 ReportPrinter.WriteTitleBlock(_document)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 ReportPrinter.ApplyTabStops(_rulers(1), _document)
 

@@ -382,7 +382,7 @@ Partial Friend NotInheritable Class CrossTabAnalyzer
 
         'Write the reports.
         CrossProducts.WriteReport(11, _lineStyle, _rulerItems, _gridCells, _headerText, _heSettings, _rulers)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(1248552))
         If _lineStyle.Option110 > 0 Then
             CrossProducts.WriteReport(100, _lineStyle, _rulerItems, _gridCells, _headerText, _heSettings, _rulers)

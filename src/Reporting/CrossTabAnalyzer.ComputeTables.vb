@@ -29,7 +29,7 @@ Namespace Reporting
             For _lineWidth = 1 To _lineStyle.RowCount
 
                 If _lineWidth Mod 50 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
 
                 If FilterEngine.IsRowAllowed(_lineWidth) Then

@@ -17,7 +17,7 @@ Partial Module CurveFitRoutines
         fit.FPT.NumNmObs = 0
         fit.FPT.CantCompute = 0
         For fit.Row = 1 To fit.FPT.NumObs
-            If fit.Row Mod 50 = 0 Then ProgressReporter.DoEvents2()
+            If fit.Row Mod 50 = 0 Then ProgressReporter.DoEvents()
             residuals(fit)
             If fit.ResidTran(fit.Row) = Missing Then Continue For
             fit.FPT.NumNmObs += 1

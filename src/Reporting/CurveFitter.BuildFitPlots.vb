@@ -114,7 +114,7 @@ Partial Friend NotInheritable Class CurveFitter
         On Error GoTo ErrorRoutine1
 
         Call ValueTools.LoadSectionNames(ProcedureNo, SectionNames)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         'Output
         LastRow = TableRows(52).ParagraphValues(0)
@@ -176,7 +176,7 @@ Partial Friend NotInheritable Class CurveFitter
         PlotFlag = TableRows(53).ParagraphValues(0)
         ColsA = TableRows(57).ParagraphValues(0)
         SeriesIndex = TableRows(58).ParagraphValues(0)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ' A confidence level given in percent becomes a tail fraction: 95 gives 0.05.
         FitSettings.FPT.Alpha = (100 - MathHelper.ReadDouble(TableRows(4).ParagraphValues(0))) / 100
@@ -259,14 +259,14 @@ Partial Friend NotInheritable Class CurveFitter
         End If
         If Len(ErrorMessage) > 0 Then GoTo ErrorSub
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ' The model text built here is reused in every plot title below.
         Call BuildModelString()
         If Len(ErrorMessage) > 0 Then GoTo ErrorSub
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         Call CurveFitRoutines.PrepareFitData(FitSettings.FPT, ValueTypes, CellValuesA, ObservedValues, DeltaVector, HessianMatrix, WeightVector, YValues, XVals, MeanVector, VectorB, StatusCode)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ' A nonzero status is used directly as an index into SectionNames to pick the message
         ' shown.
         If StatusCode > 0 Then
@@ -280,7 +280,7 @@ Partial Friend NotInheritable Class CurveFitter
 
         Call InitializeRulers()
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         'Output routine
 
         ReportSettings.PageLayout.PageBreakFlag = -1
@@ -297,10 +297,10 @@ Partial Friend NotInheritable Class CurveFitter
         ' The step is zeroed before bounds are applied and the fit runs.
         InitialStep = 0.0#
         Call ApplyBounds()
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         Call RunNonlinearFit()
         If Len(ErrorMessage) > 0 Then GoTo ErrorSub
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ' Statistics are computed only after a successful fit, because the fit's error message
         ' jumps past this point.
@@ -308,7 +308,7 @@ Partial Friend NotInheritable Class CurveFitter
 
         BuildEquationText()
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ' Each section has its own panel flag. The order of these calls is the order of the
         ' sections in the report.
@@ -326,9 +326,9 @@ Partial Friend NotInheritable Class CurveFitter
 
         If SeriesIndex <> 0 Then Call WriteLinearSummary()
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         Call ComputeRowDerivatives()
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ' This plot uses raw labels and VectorB.
         If ColsB <> 0 Then
             PlPtr = 124
@@ -366,7 +366,7 @@ Partial Friend NotInheritable Class CurveFitter
                 Call GroupUpdater.UpdateGroup(FitSettings, MeanVector, VectorB, .ParagraphValues(0), OwnerPanel)
             End With
         End If
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ' This plot uses the transformed Y label and XVals. The data kinds are kept only for code
         ' 6 and are otherwise set to 0.
@@ -395,7 +395,7 @@ Partial Friend NotInheritable Class CurveFitter
                 Call GroupUpdater.UpdateGroup(FitSettings, MeanVector, XVals, .ParagraphValues(0), OwnerPanel)
             End With
         End If
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         If FlagPlot <> 0 Then
 
             'Results
@@ -450,7 +450,7 @@ Partial Friend NotInheritable Class CurveFitter
             Call PlotWriter2.WritePlot(Coeff, PA1, FitSettings.FPT.NumPlots, FitSettings.WmfName, TableRows(PlPtr).ParagraphValues(0), OwnerPanel)
         End If
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         If SeriesCount <> 0 Then
 
             'Results
@@ -508,7 +508,7 @@ Partial Friend NotInheritable Class CurveFitter
             End With
         End If
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         If MinRows <> 0 Then
             FitSettings.FPT.DataType = 1
             FitSettings.FPT.InSp.Offset = 60
@@ -537,7 +537,7 @@ Partial Friend NotInheritable Class CurveFitter
             FitSettings.FPT.YVar = ExcludedCount
         End If
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         If MaxRows <> 0 Then
             FitSettings.FPT.DataType = 2
             FitSettings.FPT.InSp.Offset = 60
@@ -557,13 +557,13 @@ Partial Friend NotInheritable Class CurveFitter
             End If
         End If
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ' Plot settings are resolved only when at least one plot was written.
         If FitSettings.FPT.NumPlots > 0 Then
             TableFormat.FirstSectionTitle = 1
             Call ReportPrinter.ResolveSettings(FitSettings.FPT.NumPlots, SectionNames(17), 17, 18, 8, FitSettings.WmfName, SectionRowCount, SectionNames, RulerTypes, SectionList, TableFormat)
         End If
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         Call ReportPrinter.ReserveSectionSlots(BoundCount, SectionRowCount, SectionList, SectionNames)
 

@@ -91,7 +91,7 @@ Namespace Reporting
                 ' Yields to the message loop every 100 observations so the form stays responsive
                 ' on large data sets.
                 If ObsLoop Mod 100 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
                 XValue = XVals(ObsLoop)
                 CurrentY = YValues(ObsLoop)
@@ -148,7 +148,7 @@ Namespace Reporting
                 End If
             Next
             PointsUsed = ValidCount
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ParamCountPlus = ParamCountM + 1
             FitSettings.FPT.Beta = New Double(ParamCountPlus) {}
@@ -196,7 +196,7 @@ Namespace Reporting
                     Next
                 Next
             Next
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ' Back substitution from the last term down; a term whose pivot was zeroed keeps
             ' coefficient 0.
@@ -215,7 +215,7 @@ Namespace Reporting
                     End If
                 End If
             Next
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ' The sums were taken about the means, so the intercept is the response mean minus
             ' each term mean times its slope.
@@ -226,7 +226,7 @@ Namespace Reporting
                 End If
                 FitSettings.FPT.Beta(0) = FitSettings.FPT.Beta(0) - GradientPrev(LoopIndex) * FitSettings.FPT.Beta(LoopIndex)
             Next
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             If Math.Abs(FitSettings.FPT.Beta(0)) < FitSettings.FPT.Azero Then
                 FitSettings.FPT.Beta(0) = 0
             End If

@@ -257,9 +257,9 @@ Partial Friend NotInheritable Class CurveFitter
         NonFixedCount = 1
 
         For ObsIndex = 1 To FitSettings.FPT.NumObs
-            ' Only every 50th observation calls DoEvents2, which limits its cost on long loops.
+            ' Only every 50th observation calls DoEvents, which limits its cost on long loops.
             If ObsIndex Mod 50 = 0 Then
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
             End If
 
             Call ProcessObservation()

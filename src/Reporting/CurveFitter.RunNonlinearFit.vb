@@ -34,7 +34,7 @@ ML110:
         LambdaDamp = LambdaUp * LambdaDamp / LambdaDown
 
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         FitSettings.FPT.SumSquares = FitSettings.FPT.SSError
 
@@ -57,7 +57,7 @@ ML110:
 
             'Update the status bar every 100 rows
             If (ObsIndex Mod 100) = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
 
             ' fill data arrays
@@ -75,7 +75,7 @@ ML170:
 
             'Update the status bar every 50 rows
             If (ObsIndex Mod 50) = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
 
             ObsValue = ObservedValues(ObsIndex)
@@ -133,7 +133,7 @@ ML170:
 
 ML260:
         'Save G and Hmat
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
 
         ' The undamped matrix and starting parameters are kept so trial steps can be retried.
@@ -163,7 +163,7 @@ ML260:
 
 ML330:
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         'Invert HMat, get inverse and dampened Hmat
         For ParamLoop = 1 To FitSettings.FPT.NumParms

@@ -135,7 +135,7 @@ Partial Friend NotInheritable Class CurveFitter2
         TitleRow = CInt(ParamRecords(57).ParagraphValues(0))
         PageWidth = CInt(ParamRecords(58).ParagraphValues(0))
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         FitType.FPT.Alpha = MathHelper.ReadDouble(ParamRecords(54).ParagraphValues(0))
         MaxLabels = SpecParser.ReadFirstValue(0, ParamRecords(83).ParagraphValues(0))
@@ -192,7 +192,7 @@ Partial Friend NotInheritable Class CurveFitter2
         Fit()
         If Len(ErrorMessage) > 0 Then GoTo ShowMsg
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ReportPrinter.ResetDocument(Report)
         InitRulers()
@@ -204,31 +204,31 @@ Partial Friend NotInheritable Class CurveFitter2
         Report.FirstSectionTitle = 1
 
         WriteParameters()
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         InitialStep = 0
         ApplyParameterBounds()
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         RunNonlinearFit()
         If Len(ErrorMessage) > 0 Then GoTo ShowMsg
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         CurveFitRoutines.ComputeStatisticsFromMatrix(FitType.FPT, DesignMatrix, FitType.FPT.CorrInv, Delta, JacobianRow, FitType.FPT.FixedBound, Hessian, Direction)
         BuildExpressionText()
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         WriteReport()
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         WriteMatrixSection()
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         WriteHeader()
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ProcessObservations()
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ' This draws the fit on the original scale, using BetaCopy and Offsets. Its edit flag
         ' comes from the record after the plot record (34 and 35). The block gated by LeftMargin
@@ -257,7 +257,7 @@ Partial Friend NotInheritable Class CurveFitter2
             GroupUpdater.PlotFitResults(FitType, BetaCopy, Offsets, ParamRecords(ParmNo1).ParagraphValues(0), Panel)
         End If
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         If LeftMargin <> 0 Then
             FitType.FPT.FuncType = 2
@@ -285,7 +285,7 @@ Partial Friend NotInheritable Class CurveFitter2
             GroupUpdater.PlotFitResults(FitType, Observed, Xs, ParamRecords(ParmNo2).ParagraphValues(0), Panel)
         End If
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         If PlotColumns <> 0 Then
             ParmNo3 = 38
@@ -350,7 +350,7 @@ Partial Friend NotInheritable Class CurveFitter2
             PlotWriter2.WritePlot(sp, PlotData, FitType.FPT.NumPlots, FitType.WmfName, ParamRecords(ParmNo3).ParagraphValues(0), Panel)
         End If
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         If LineCount <> 0 Then
             ParmNo4 = 72
@@ -406,7 +406,7 @@ Partial Friend NotInheritable Class CurveFitter2
             PlotWriter2.WritePlot(sp2, PlotData2, FitType.FPT.NumPlots, FitType.WmfName, ParamRecords(ParmNo4).ParagraphValues(0), Panel)
         End If
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         If Column2 <> 0 Then
             FitType.FPT.DataType = 1
@@ -441,7 +441,7 @@ Partial Friend NotInheritable Class CurveFitter2
             FitType.FPT.YVar = PrintIndex
         End If
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         If PlotRows <> 0 Then
             FitType.FPT.DataType = 2
@@ -466,14 +466,14 @@ Partial Friend NotInheritable Class CurveFitter2
             End If
         End If
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         If FitType.FPT.NumPlots > 0 Then
             Report.FirstSectionTitle = 1
             ReportPrinter.ResolveSettings(FitType.FPT.NumPlots, Messages(17), 17, 18, 8, FitType.WmfName, SectionTotal, Messages, Rulers, Sections, Report)
         End If
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ReportPrinter.ReserveSectionSlots(SignificantCount, SectionTotal, Sections, Messages)
 

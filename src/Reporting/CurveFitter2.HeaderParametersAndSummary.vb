@@ -51,7 +51,7 @@ Namespace Reporting
             ' Any level other than exactly 1, higher ones included, prints nothing.
             If VerboseLevel <> 1 Then Return
             PageLayout.OutputWidth = 20
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             Report.TitleRuler = Rulers(1)
             ReportPrinter.WriteTitleBlock(Report)
             ReportPrinter.ApplyTabStops(Rulers(1), Report)

@@ -14,7 +14,7 @@ Partial Friend NotInheritable Class CurveFitter2
 
 		For ObsIndex = 1 To FitType.FPT.NumObs
 			If ObsIndex Mod 50 = 0 Then
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 			End If
 			XValue = Xs(ObsIndex)
 			CurrentX = Observed(ObsIndex)
@@ -75,7 +75,7 @@ Partial Friend NotInheritable Class CurveFitter2
 				Next StepIndex
 			End If
 		Next ObsIndex
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 		ActiveTerms = ActiveCount
 		ParamDim = TermCount + 1
@@ -92,12 +92,12 @@ Partial Friend NotInheritable Class CurveFitter2
 				Exit Sub
 			End If
 		Next StepIndex
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 		For StepIndex = 0 To ParamTotal
 			FitType.FPT.Gradient(StepIndex) = Hessian(StepIndex)
 		Next StepIndex
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 		ParamCountCheck = CurveFitRoutines.PackedIndex(ParamDim, ParamDim)
 		' At least one valid row per term plus one is required.
@@ -127,7 +127,7 @@ Partial Friend NotInheritable Class CurveFitter2
 				Next StepIndex
 			Next ObsIndex
 		Next ParamIndex
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 		'PerformBackwardSweep
 		For StepIndex = TermCount To 1 Step -1
@@ -145,7 +145,7 @@ Partial Friend NotInheritable Class CurveFitter2
 				End If
 			End If
 		Next StepIndex
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		' The intercept starts as the mean of the last column, and each slope times its term's
 		' mean is then subtracted from it.
 		FitType.FPT.Beta(0) = Delta(ParamDim)
@@ -167,7 +167,7 @@ Partial Friend NotInheritable Class CurveFitter2
 		ReDim Delta(0)
 		ReDim FitType.FPT.Gradient(0)
 
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 	End Sub
 

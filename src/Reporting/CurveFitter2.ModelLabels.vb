@@ -63,7 +63,7 @@ Partial Friend NotInheritable Class CurveFitter2
 			ErrorMessage = StringTable.GetString(926102)
 			Exit Sub
 		End If
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		
 	End Sub
 	
@@ -113,7 +113,7 @@ Partial Friend NotInheritable Class CurveFitter2
 			End If
 		Next StepIndex
 		
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		For StepIndex = 1 To 5
 			If InStr(FitType.FPT.Mdl, Chr(70 + StepIndex)) > 0 Then
 				ParamIndex = ParamIndex + 1
@@ -143,7 +143,7 @@ Partial Friend NotInheritable Class CurveFitter2
 			End If
 		Next StepIndex
 		
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		' The second-variable part is added only when at least one of its terms was appended.
 		If (NegativeText <> StringTable.GetString(28070)) Then
 			ExpressionTop = StringTable.GetString(37189) & ExpressionTop & StringTable.GetString(926095) & NegativeText & StringTable.GetString(36888)

@@ -234,7 +234,7 @@ Partial Friend NotInheritable Class CurveFitter2
         ColIndex = 1
         For ObsRow = 1 To FitType.FPT.NumObs
             If ObsRow Mod 50 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
             UpdateResidual()
             ' Only rows with a residual count toward NumNmObs and the sums.

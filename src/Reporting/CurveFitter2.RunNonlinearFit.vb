@@ -32,14 +32,14 @@ Step110:
                 ' DampingDecrease.
                 DampingFactor = DampingDecrease * DampingFactor / DampingIncrease
 
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 ' Baseline SSE for the acceptance test after the trial step.
                 FitType.FPT.SumSquares = FitType.FPT.SSError
 
                 WriteSummary()
 
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 ' Accumulators are cleared because each accepted step rebuilds the gradient and
                 ' Hessian from scratch.
@@ -50,7 +50,7 @@ Step110:
                     UpdateResidual()
                 Next ObsRow
 
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 'Step size for numerical derivatives
                 FitType.FPT.DerivStep = Precision * System.Math.Sqrt(ConvergenceTol)
@@ -58,7 +58,7 @@ Step110:
                 For ObsRow = 1 To FitType.FPT.NumObs
                     ' Yields to the UI every 50 rows so long fits stay responsive.
                     If (ObsRow Mod 50) = 0 Then
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                     End If
                     ObservedY = PrevY(ObsRow)
                     ObservedX = PrevX(ObsRow)
@@ -113,7 +113,7 @@ Step260:
 
                 NoteWriter.AppendText(Panel.RichTextBox_Notes, ReportSettings.MessageTexts(589) & StringTable.GetString(50054) & CStr(IterationNumber))
 
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 'Replace Hessian with Hessian + Damping*Diag(Hessian) + Epsilon*Damping*Identity matrix
 
@@ -145,7 +145,7 @@ Step280:
 
 
 Step300:
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 For ParamIndex = 1 To FitType.FPT.NumParms
                     ' In packed storage, the diagonal of row p is at p(p+1)/2; for p=3 that is 6.

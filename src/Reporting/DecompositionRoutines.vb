@@ -44,7 +44,7 @@ Module DecompositionRoutines
       Dim j As Integer
       Redim m(N, pp), lngdetm(N, pp)
       For i As Integer = 0 To N
-         Call ProgressReporter.DoEvents2()
+         Call ProgressReporter.DoEvents()
          Dim nu As Double = k(i) - 1.0
          ReDim p2(pp, pp)
 
@@ -153,7 +153,7 @@ Module DecompositionRoutines
        ByRef LRSmall As Double)
 
       LRSmall = 0.0
-      ProgressReporter.DoEvents2()
+      ProgressReporter.DoEvents()
       ' The -999999999 sentinel or a single group skips the test, giving p-values of 1 and degrees
       ' of freedom of 0. SSSmall keeps its incoming value.
       If lngU <> -999999999.0 And k > 1 Then

@@ -108,7 +108,7 @@ Namespace Reporting
                     ' Every 100 rows the UI gets a chance to process events and a progress note is
                     ' written.
                     If RowCount_Int Mod 100 = 0 Then
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(998425) & RowCount_Int)
                     End If
                     If FilterEngine.IsRowAllowed(RowCount_Int) = True Then
@@ -154,7 +154,7 @@ Namespace Reporting
                 ' the row range is empty.
                 Regression.NumRowsProcessed += 1
                 If RowCount_Int Mod 100 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(998472) & RowCount_Int)
                 End If
                 If FilterEngine.IsRowAllowed(RowCount_Int) = True Then

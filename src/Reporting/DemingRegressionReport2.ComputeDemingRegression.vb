@@ -82,7 +82,7 @@ Partial Friend NotInheritable Class DemingRegressionReport2
 
 				' Every 100 rows the UI is pumped and progress is noted.
 				If (i Mod 100) = 0 Then
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(998425) & i)
 				End If
 
@@ -144,7 +144,7 @@ Partial Friend NotInheritable Class DemingRegressionReport2
 			_regression.NumRowsProcessed = _regression.NumRowsProcessed + 1
 
 			If (Row Mod 100) = 0 Then
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(998472) & Row)
 			End If
 

@@ -112,7 +112,7 @@ Namespace Reporting
                 For i = FirstRowIndex To LastRowIndex
                     'Notes
                     If i Mod 100 = 0 Then
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         NoteWriter.AppendText(ReportPanel.RichTextBox_Notes, _
                                               StringTable.GetString(998425) & i)
                     End If
@@ -168,7 +168,7 @@ Namespace Reporting
             For ii = FirstRowIndex To LastRowIndex
                 'Notes
                 If ii Mod 100 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(ReportPanel.RichTextBox_Notes, _
                                           StringTable.GetString(998472) & ii)
                 End If

@@ -25,7 +25,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
         For _pairCounter = 1 To _pairLimit
             ' Every 100 rows the UI gets a chance to process messages so it stays responsive
             ' during long scans.
-            If _pairCounter Mod 100 = 0 Then ProgressReporter.DoEvents2()
+            If _pairCounter Mod 100 = 0 Then ProgressReporter.DoEvents()
             If FilterEngine.IsRowAllowed(_pairCounter) Then
                 CellWriter.ReadRecord(_pairCounter, _inputSize, _valueItems, ExtraObjects, _missingCount)
                 ' Flags are only ever set to 1, so the array is reallocated to reset every flag to
@@ -53,7 +53,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
             End If
         Next _pairCounter
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         For _outerIndex = 1 To _inputSize
             For _innerIndex = _outerIndex To _inputSize
@@ -67,11 +67,11 @@ Partial Friend NotInheritable Class DistanceAnalysis
             Next _innerIndex
         Next _outerIndex
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         'Loop through row data again.  Compute cross product matrix
         For _pairCounter = 1 To _pairLimit
-            If _pairCounter Mod 100 = 0 Then ProgressReporter.DoEvents2()
+            If _pairCounter Mod 100 = 0 Then ProgressReporter.DoEvents()
             ' This must admit the same rows as the first pass, or the deviations are taken from
             ' means of different data.
             If FilterEngine.IsRowAllowed(_pairCounter) Then
@@ -114,7 +114,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
             Next _innerIndex
         Next _outerIndex
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         Array.Clear(_pairCounts, 0, _pairCounts.Length)
         Array.Clear(_crossProductsB, 0, _crossProductsB.Length)
@@ -153,7 +153,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
             Next _columnCursor
         Next _rowCursor
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         Array.Clear(_weightMatrix, 0, _weightMatrix.Length)
 
@@ -174,7 +174,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
                 ' distances 1, 2 and 3 give mean 2 and a total of 2.
                 _maxStress += (_pairDistances(_rowCursor) - _totalDistance) * (_pairDistances(_rowCursor) - _totalDistance)
             Next _rowCursor
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         End If
 
     End Sub

@@ -7,7 +7,7 @@ Namespace Reporting
 		Private Sub WriteColumnHeaders()
 			_heWriter.TitleRuler = _rulers(6)
 			ReportPrinter.WriteTitleBlock(_heWriter)
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			ReportPrinter.ApplyTabStops(_rulers(1), _heWriter)
 			ReportPrinter.ApplyFormatting(_heWriter, 1, 1)
 			ReportPrinter.WriteTitle2(_messages(40), 0, _heWriter)
@@ -105,7 +105,7 @@ Namespace Reporting
 				Next _columnCursor
 			Next _rowCursor
 
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 
 			_rowLabel = ""
 			_columnLabel = ""
@@ -159,7 +159,7 @@ Namespace Reporting
 
 		Private Sub WriteSummaryHeader()
 			_heWriter.TitleRuler = _rulers(6)
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			ReportPrinter.WriteTitleBlock(_heWriter)
 			ReportPrinter.ApplyTabStops(_rulers(1), _heWriter)
 			ReportPrinter.ApplyFormatting(_heWriter, 1, 1)

@@ -143,7 +143,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
             End If
         Loop
         _clusterStart = 1
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
         Do
             _pairCounter = Me._mergeBounds(_clusterStart)
             _clusterEnd = _clusterStart + _pairCounter - 1
@@ -228,10 +228,10 @@ Partial Friend NotInheritable Class DistanceAnalysis
                             _maxValue
                 Next
             Next
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
 
             Call CenterAndScale()
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
 
             Call ComputeNorms()   'call the function
 
@@ -284,7 +284,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
             Next
 
             Call CenterAndScale()
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
             Call ComputeNorms()   'call the function
 
             _nextStress = _stressNumerator / _normalizer

@@ -13,7 +13,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
         CenterAndScale()
 
         Do
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ComputeNorms()
 
             ' Zero columns gives 0 instead of a division by zero.
@@ -80,7 +80,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
                 _epsilon = _epsilon + _coordinates(_rowCursor, _columnCursor) * _coordinates(_rowCursor, _columnCursor)
             Next _rowCursor
         Next _columnCursor
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
     End Sub
 
@@ -111,7 +111,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
                 _centeredMatrix(0, 0) = _centeredMatrix(0, 0) + _scratchValue + _scratchValue
             Next _columnCursor
         Next _rowCursor
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ' Grand mean over all n*n cells; row and column sums become means below.
         _centeredMatrix(0, 0) = _centeredMatrix(0, 0) / _itemCount / _itemCount
@@ -129,7 +129,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
 
         ' If the parameter is ByRef, the parentheses pass a copy, so _itemCount cannot be changed.
         MatrixPrinter.ComputeEigenDecomposition((_itemCount), 1, _centeredMatrix, _eigenValues, _eigenVectors)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ComputeBounds()
 
@@ -140,7 +140,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
         For _dimensionCursor = 1 To _itemCount
             UpdateDistances()
         Next _dimensionCursor
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         LabelCount = 0
         ' The recomputation leaves _expectedDistances for the chosen dimension count; above the
@@ -165,7 +165,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
             _observedValues(_rowCursor) = _tolerance
             _fittedValues(_rowCursor) = -1.7E+308
         Next _rowCursor
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         For _rowCursor = 1 To _itemCount
             For _columnCursor = 1 To _itemCount
@@ -201,7 +201,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
                 End If
             Next _columnCursor
         Next _rowCursor
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
     End Sub
 
     Private Sub SortIndices()

@@ -86,7 +86,7 @@ Namespace Reporting
 			ReportPrinter.ResetDocument(_heWriter)
 			FillRulerSections()
 			WriteHeader()
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 
 			' The analysis runs only with at least two items, and only if the largest observation
 			' count equals the item count or one less, unless RowCount is 2. Otherwise the header
@@ -100,25 +100,25 @@ Namespace Reporting
 				If _plotMode = 0 Then
 					_useColumnMode = 0
 					CenterDistances()
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					If _tableColumns <> 0 Then
 						BuildPrimaryTable()
 					End If
 
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					If _pageCount <> 0 Then
 						WriteSummary()
 					End If
 
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					If _upperBound <> 0 Then
 						BuildSectionTable()
 					End If
 
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					SortIndices()
 
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					If _tableRows <> 0 Then
 						WriteDetails()
 					End If
@@ -127,14 +127,14 @@ Namespace Reporting
 						_fontSize = 34
 						GridDivisions = 35
 						ClusterContent()
-						ProgressReporter.DoEvents2()
+						ProgressReporter.DoEvents()
 						WritePlots()
 					End If
 				Else
 					_useColumnMode = -1
 
 					RunOrdination()
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					If _tableColumns <> 0 Then
 						If _randomStart = 1 Then
 							BuildPrimaryTable()
@@ -145,23 +145,23 @@ Namespace Reporting
 						WriteHistogram()
 					End If
 
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					If _upperBound <> 0 Then
 						BuildSectionTable()
 					End If
 
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					If _tableRows <> 0 Then
 						WriteDetails()
 					End If
 
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					If _lowerBound <> 0 Then
 						_fontSize = 34
 						GridDivisions = 35
 						TabIndex = 0
 						ClusterContent()
-						ProgressReporter.DoEvents2()
+						ProgressReporter.DoEvents()
 					End If
 					' The second plot uses its own font, grid and tab settings. It is set after
 					' the first plot so it does not overwrite the first plot's values.
@@ -172,7 +172,7 @@ Namespace Reporting
 						CheckPrintX()
 					End If
 					WritePlots()
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 				End If
 			End If
 			WriteFootnotes()
@@ -277,7 +277,7 @@ ShowError:
 						_sumOfSquares = _sumOfSquares + _distance * _distance
 					Next
 				Next
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				ComputeVariance()
 			End If
 

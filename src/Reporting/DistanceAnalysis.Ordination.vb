@@ -77,7 +77,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
         ReDim _clusterWeights(_itemCount)
         For _stepCursor = ReplicateCount To LastRow
             _dimensionCursor = _stepCursor
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             For _rowCursor = 1 To _dimensionCursor
                 For _columnCursor = 1 To _itemCount
                     ' With a computed start the coordinates are not reset, so each pass begins

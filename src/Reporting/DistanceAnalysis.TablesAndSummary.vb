@@ -61,7 +61,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
     Private Sub BuildSecondaryTable()
         _heWriter.TitleRuler = _rulers(6)
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ReportPrinter.WriteTitleBlock(_heWriter)
         ReportPrinter.ApplyTabStops(_rulers(1), _heWriter)
 
@@ -162,7 +162,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
     Private Sub WriteSummary()
 
         NoteWriter.AppendText(_panel.RichTextBox_Notes, _messages(22))
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ReportSettings.PageLayout.OutputWidth = 9 + LastRow
 

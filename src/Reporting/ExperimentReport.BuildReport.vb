@@ -119,7 +119,7 @@ Namespace Reporting
             End If
          Next
          ReadDataRows()
-         ProgressReporter.DoEvents2()
+         ProgressReporter.DoEvents()
          BuildRankTable()
          ' Each step reports failure only through a non-empty ErrorMessage. The check must follow
          ' each call so later steps never run on partial tables.
@@ -139,7 +139,7 @@ Namespace Reporting
             GoTo ReportError
          End If
          ReportPrinter.ResetDocument(Writer)
-         ProgressReporter.DoEvents2()
+         ProgressReporter.DoEvents()
          Writer.Ptt.Title = Titles(1)
          InitializeRulers()
          ReportSettings.PageLayout.PageBreakFlag = 0
@@ -148,37 +148,37 @@ Namespace Reporting
          ReportSettings.PageLayout.CurrentPage = ReportSettings.PageLayout.CurrentPage + 1
          ReportPrinter.ApplyTabStops(Rulers(1), Writer)
          WriteFactorList()
-         ProgressReporter.DoEvents2()
+         ProgressReporter.DoEvents()
          BuildEffectTable()
          If Len(ErrorMessage) > 0 Then
             GoTo ReportError
          End If
          CollectWords()
-         ProgressReporter.DoEvents2()
+         ProgressReporter.DoEvents()
          WriteFactorSection()
-         ProgressReporter.DoEvents2()
+         ProgressReporter.DoEvents()
          WriteSummaryHeader()
-         ProgressReporter.DoEvents2()
+         ProgressReporter.DoEvents()
          ComputeStatistics()
-         ProgressReporter.DoEvents2()
+         ProgressReporter.DoEvents()
          LoadSectionData()
          If Len(ErrorMessage) > 0 Then
             GoTo ReportError
          End If
          BuildReport()
-         ProgressReporter.DoEvents2()
+         ProgressReporter.DoEvents()
          WriteAnovaSection()
-         ProgressReporter.DoEvents2()
+         ProgressReporter.DoEvents()
          WriteEstimates()
-         ProgressReporter.DoEvents2()
+         ProgressReporter.DoEvents()
          If Total <> 0 Then
             WriteTwoFactorInteractions()
          End If
-         ProgressReporter.DoEvents2()
+         ProgressReporter.DoEvents()
          If [End] <> 0 Then
             WriteThreeFactorInteractions()
          End If
-         ProgressReporter.DoEvents2()
+         ProgressReporter.DoEvents()
          If Start <> 0 Then
             ' Items 24 and 25 hold the plot settings passed to CreateProbPlot.
             Stage = 24

@@ -66,7 +66,7 @@ Partial Friend NotInheritable Class ExperimentReport
 			For RowCounter = 1 To RowCountN
 				' Lets the interface respond every 20 rows.
 				If RowCounter Mod 20 = 0 Then
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 				End If
 				For RepeatIndex = 1 To TrialCount
 					If CurrentLevels(RepeatIndex) = Bins(RowCounter) Then

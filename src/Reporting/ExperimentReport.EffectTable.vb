@@ -27,7 +27,7 @@ Partial Friend NotInheritable Class ExperimentReport
         Codes(0) = StringTable.GetString(50054)
         Do
             If RowCounter Mod 20 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
             RowCounter = RowCounter + 1
             '        the kth bit is represented as 2^(k-1), i.e. 1,2,4,...
@@ -55,7 +55,7 @@ Partial Friend NotInheritable Class ExperimentReport
         Coefficients = New Double(RowCountN, TotalColumns) {}
         For RowCounter = 1 To RowCountN
             If RowCounter Mod 10 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
             Weights(RowCounter) = RandomSource.NextRandom()
             For TermIndex = 1 To TotalColumns
@@ -108,7 +108,7 @@ Partial Friend NotInheritable Class ExperimentReport
             Norms = New Double(LastIndex) {}
             For RowCounter = 1 To RowCountN
                 If RowCounter Mod 10 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     With Panel
                         NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(1020722) & RowCounter)
                     End With
@@ -122,7 +122,7 @@ Partial Friend NotInheritable Class ExperimentReport
                 ' Each row here costs RowCountN*LastIndex steps, so the window is pumped every
                 ' second row.
                 If RowCounter Mod 2 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     With Panel
                         NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(1020755) & RowCounter)
                     End With
@@ -139,7 +139,7 @@ Partial Friend NotInheritable Class ExperimentReport
             SelectedCount = 0
             '  figure out which ones conform with the test
             For TermIndex = 1 To TotalColumns
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 With Panel
                     NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(1020788) & TermIndex & StringTable.GetString(325985) & TotalColumns)
                 End With
@@ -171,7 +171,7 @@ Partial Friend NotInheritable Class ExperimentReport
         MaxParts = 0
         For TermIndex = 1 To CellLimit
             If TermIndex Mod 20 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
             MaxParts = MaxParts + 1
             LevelNames(MaxParts) = Names(TermIndex)

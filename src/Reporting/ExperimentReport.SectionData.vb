@@ -80,7 +80,7 @@ Partial Friend NotInheritable Class ExperimentReport
 			ColumnNo = StringSplitter.SplitWords(Comment, Keys)
 			ReDim Counts(TotalColumns + 5000)
 			RepeatCount = 0
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			For Rank = 1 To ColumnNo
 				SecondTerm = MathHelper.ParseNumber(Keys(Rank))
 				' A number outside 1 to TotalColumns sets ErrorMessage and leaves before any

@@ -67,7 +67,7 @@ Partial Friend NotInheritable Class ExperimentReport
          For RowCounter = 1 To RowCountN
             ' Events are pumped every 20 rows to keep the form responsive.
             If (RowCounter Mod 20 = 0) Then
-               ProgressReporter.DoEvents2()
+               ProgressReporter.DoEvents()
             End If
             Deviation = Responses(RowCounter) - Mean
             For TermIndex = 1 To TotalColumns
@@ -97,7 +97,7 @@ Partial Friend NotInheritable Class ExperimentReport
       If Replicates > 1 Then
          For RowCounter = 1 To RowCountN
             If (RowCounter Mod 20 = 0) Then
-               ProgressReporter.DoEvents2()
+               ProgressReporter.DoEvents()
             End If
             CellWriter.AddWeighted(Scores(RowCounter), OriginalIndex(RowCounter), LevelIndex)
          Next RowCounter
@@ -124,7 +124,7 @@ Partial Friend NotInheritable Class ExperimentReport
       RowCounter = 0
       For Index = 1 To ExperimentCount
          If (Index Mod 20 = 0) Then
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
          End If
          If FilterEngine.IsRowAllowed(Index) Then
             CellWriter.ReadRecord(Index, FactorLimit, ValueTypes, RawValues, Found)

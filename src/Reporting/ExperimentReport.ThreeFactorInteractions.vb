@@ -13,7 +13,7 @@ Namespace Reporting
             ReDim Headings(3)
 
             For FactorAIndex = 1 To Offset - 1
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 Headings(1) = FactorsByIndex(FactorAIndex).VarName
 
                 For FactorBIndex = FactorAIndex + 1 To Offset

@@ -9,7 +9,7 @@ Partial Friend NotInheritable Class ExperimentReport
         ' Each unordered pair is taken once: 4 factors give 6 tables. With Offset below 2 nothing
         ' is written.
         For FactorAIndex = 1 To Offset - 1
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             Headings(1) = FactorsByIndex(FactorAIndex).VarName
             For FactorBIndex = FactorAIndex + 1 To Offset
                 Headings(2) = FactorsByIndex(FactorBIndex).VarName

@@ -63,7 +63,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
                     If Len(ErrorMessage) > 0 Then Exit Sub
                 Next XVarIndex
             Next YVarIndex
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' Plot settings are resolved only if at least one plot was produced.
             If PlotSequence > 0 Then
                 Document.FirstSectionTitle = 1
@@ -93,7 +93,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
             'Page Heading
             If HeaderWritten = 0 Then
                 ' Called once per heading rather than once per row.
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 Document.TitleRuler = Rulers(6)
                 ReportPrinter.WriteTitleBlock(Document)
                 ReportPrinter.ApplyTabStops(Rulers(1), Document)
@@ -200,7 +200,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
 
             'Page Heading
             If HeaderWritten = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 Document.TitleRuler = Rulers(6)
                 ReportPrinter.WriteTitleBlock(Document)
                 ReportPrinter.ApplyTabStops(Rulers(1), Document)

@@ -27,7 +27,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
             ReDim TransformMatrix(NumSelectedVars, NumSelectedVars)
             ReDim RawLoadings(NumSelected, NumSelectedVars)
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             For RowIndex = 1 To NumSelectedVars
                 ShiftedIndex = RowIndex + NumSelected
@@ -36,7 +36,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
                 Next ItemIndex
             Next RowIndex
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             For RowIndex = 1 To NumSelectedVars
                 ShiftedIndex = RowIndex + NumSelected
@@ -64,7 +64,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
             ' Every 1000 rows the UI gets a chance to repaint and the notes show how far the scan
             ' has reached.
             If ColIndex Mod 1000 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(ColIndex))
             End If
             If FilterEngine.IsRowAllowed(ColIndex) Then
@@ -96,13 +96,13 @@ Partial Friend NotInheritable Class FactorAnalysisReport
             ColMeans(ColumnIdx) = ColMeans(ColumnIdx) / CaseCount
         Next ColumnIdx
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         NoteWriter.AppendText(Panel.RichTextBox_Notes, Messages(11))
 
         'Get the sums of squares and cross products
         For ColIndex = 1 To NumCases
             If ColIndex Mod 1000 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(920181) & CStr(ColIndex))
             End If
             ' This pass must accept exactly the rows the first pass accepted, or the deviations
@@ -155,7 +155,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
             VarianceSums(VarIndex) = System.Math.Sqrt(VarianceSums(VarIndex) / (CaseCount - 1))
         Next VarIndex
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
     End Sub
 
@@ -165,7 +165,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
         ' Controls are removed from last to first. Each step narrows the block so that a removed
         ' control is not touched again.
         For ColIndex = NumSelectedVars To 1 Step -1
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             BlockSize = NumSelected + ColIndex - 1
             SortKey = CountSecond + ColIndex - 1
             ' The bounds exclude the current control's own row and column, so the values read in

@@ -56,14 +56,14 @@ Partial Friend NotInheritable Class FactorAnalysisReport
             Exit Sub
         End If
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ReDim ScratchMatrix(TotalDim, TotalDim)
 
         For RowIndex = 1 To NumObservations
             ' Yields to the UI every fourth row so long loops keep the form responsive.
             If RowIndex Mod 4 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
             ' Rows past NumFactors hold the cross block. This multiplies it by the inverted first
             ' block.
@@ -79,7 +79,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
         ' CovMatrix becomes the cross block times the inverse times the transposed cross block.
         For RowIndex = 1 To NumObservations
             If RowIndex Mod 4 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
             For ColIndex = 1 To NumObservations
                 PairIndex = ColIndex + NumFactors
@@ -112,7 +112,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
             Next
         Next
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         For RowIndex = 1 To NumObservations
             For ColIndex = 1 To NumObservations
@@ -123,7 +123,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
             Next
         Next
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ' A negative eigenvalue from rounding gets a zero deviation and a note instead of a
         ' failure.
@@ -150,7 +150,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
             Next
         Next
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         For RowIndex = 1 To NumFactors
             For ColIndex = 1 To NumObservations
@@ -189,7 +189,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
             Next
         Next
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         For RowIndex = 1 To NumObservations
             DenomSums(RowIndex) = 0
@@ -218,7 +218,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
             Next
         Next
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         For RowIndex = 1 To NumObservations
             ShiftedIndex = RowIndex + NumFactors
@@ -238,7 +238,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
             Next
         Next
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         For RowIndex = 1 To NumObservations
             ColSquaredSums(RowIndex) = ColSquaredSums(RowIndex) / ObservationCount

@@ -69,7 +69,7 @@ Namespace Reporting
             ' Grow both lists first so the appending loops below have room for the combined list.
             ReDim Preserve Factors(NumDataVars)
             ReDim Preserve FactorTable(NumDataVars)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' Keep the original group sizes before NumSelected and CountSecond are both set to the
             ' combined count.
             NumFactors = NumSelected

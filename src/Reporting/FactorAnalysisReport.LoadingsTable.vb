@@ -27,7 +27,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
             For RowIndex = 1 To NumCols
 
                 If HeaderWritten = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     Document.TitleRuler = Rulers(6)
 
                     Call ReportPrinter.WriteTitleBlock(Document)

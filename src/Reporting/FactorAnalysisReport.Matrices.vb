@@ -101,7 +101,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
         Dim Line As Integer
         Dim pc As integer
 
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
 
         Line = 50
         pc = 50
@@ -218,7 +218,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
             Next RowCount
         End If
 
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
 
     End Sub
 

@@ -61,7 +61,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
 			Dim BKS(.NumRows) As ScatterPlots.PlotArrayType
 			PairIndex = 0
 
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			For ObsIndex = 1 To NumCases
 				If SelectionFlags(ObsIndex) = 1 Then
 					PairIndex += 1
@@ -75,7 +75,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
 					BKS(PairIndex).Y = ScoreMatrix(ObsIndex, YVarIndex)
 				End If
 			Next ObsIndex
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 
 			' The plot is written only when at least one selected case was collected.
 			If PairIndex > 0 Then
@@ -83,7 +83,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
 				Call PlotWriter2.WritePlot(SC, BKS, PlotSequence, Captions, PlotSettings(CurrentSection).Arg(0), _
 				Panel)
 			End If
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 
 		End With
 	End Sub
@@ -97,7 +97,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
 		With Panel
 			Call NoteWriter.AppendText(.RichTextBox_Notes, Messages(4))
 		End With
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		For ColIndex = 1 To NumCases
 			For ItemIndex = 1 To GroupWidth
 				' Unselected cases get empty text so every case row still receives a cell for each
@@ -120,7 +120,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
 				End If
 			Next ItemIndex
 		Next ColIndex
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 	End Sub
 
 	Private Sub BuildPageTitle()
@@ -147,7 +147,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
 			Line1PartB = ""
 		End If
 		Document.Ptt.Line2a = XLabelPrefix & StringTable.GetString(920340)
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		If (NumObservations <= 5) Then
 			' Factors holds factors first, then observations from NumFactors + 1, then selected
 			' variables up to NumVariables.
@@ -166,7 +166,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
 			Line1PartA = ""
 			Line1PartB = ""
 		End If
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		If (NumSelectedVars > 0) Then
 			Document.Ptt.Line3a = StringTable.GetString(920370)
 			If (NumSelectedVars <= 5) Then
@@ -198,7 +198,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
 	End Sub
 
 	Private Sub ComputeAxisScales()
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		Scale1 = PctDiff * RemainingCount
 		' Uses the smaller of the two counts; for example, CaseCount 50, 2 selected vars, 3
 		' factors and 4 observations give 50 - 2 - 3 - 1 = 44.

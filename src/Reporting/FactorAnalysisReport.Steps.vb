@@ -18,7 +18,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
         ReDim CaseValues(NumDataVars)
         SelectedCount = 0
         For ColIndex = 1 To NumCases
-            If ColIndex Mod 1000 = 0 Then ProgressReporter.DoEvents2()
+            If ColIndex Mod 1000 = 0 Then ProgressReporter.DoEvents()
             If Not FilterEngine.IsRowAllowed(ColIndex) Then Continue For
             CellWriter.ReadRecord(ColIndex, NumDataVars, Variables, DataRows, ReadStatus)
             If ReadStatus <> 0 Then Continue For

@@ -46,7 +46,7 @@ Namespace Reporting
             Call ReportPrinter.AddSectionEntry(57, 57, RulerCount, Sections)
 
             HeType.TitleRuler = Rulers(6)
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
             Call ReportPrinter.WriteTitleBlock(HeType)
             Call ReportPrinter.ApplyTabStops(Rulers(1), HeType)
             Call ReportPrinter.ApplyFormatting(HeType, 1, 1)
@@ -67,7 +67,7 @@ Namespace Reporting
             ' title block and column headers so the table does not start without its headings.
             If ReportSettings.PageLayout.CurrentPage + LastRow > ReportSettings.PageLayout.PageLimit Then
                 HeType.TitleRuler = Rulers(6)
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
                 Call ReportPrinter.WriteTitleBlock(HeType)
                 Call ReportPrinter.ApplyTabStops(Rulers(1), HeType)
                 Call ReportPrinter.ApplyFormatting(HeType, 1, 1)
@@ -85,7 +85,7 @@ Namespace Reporting
                 CorrelationItems(0).RunOptions.NAlphas, CorrelationItems(0).RunOptions.Alpha, ColumnCount, HeType)
             If ReportSettings.PageLayout.CurrentPage + LastRow > ReportSettings.PageLayout.PageLimit Then
                 HeType.TitleRuler = Rulers(6)
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
                 Call ReportPrinter.WriteTitleBlock(HeType)
                 Call ReportPrinter.ApplyTabStops(Rulers(1), HeType)
                 Call ReportPrinter.ApplyFormatting(HeType, 1, 1)
@@ -102,7 +102,7 @@ Namespace Reporting
                 CorrelationItems(0).RunOptions.NAlphas, CorrelationItems(0).RunOptions.Alpha, ColumnCount, HeType)
             If ReportSettings.PageLayout.CurrentPage + LastRow > ReportSettings.PageLayout.PageLimit Then
                 HeType.TitleRuler = Rulers(6)
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
                 Call ReportPrinter.WriteTitleBlock(HeType)
                 Call ReportPrinter.ApplyTabStops(Rulers(1), HeType)
                 Call ReportPrinter.ApplyFormatting(HeType, 1, 1)

@@ -122,9 +122,9 @@ Namespace Reporting
 			' XValues(2) is read as SumSquares below, so this call must come first. Mean must
 			' already be the average by this point.
 			HypothesisTests.ComputeRankMoments(FirstGroupStats.N, FirstGroupData, FirstGroupStats.Mean, FirstNormTest.MaxMoments, XValues, FirstGroupValues, OwnerPanel)
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			HypothesisTests.ComputeRankMoments(SecondGroupStats.N, SecondGroupData, SecondGroupStats.Mean, SecondNormTest.MaxMoments, YValues, SecondGroupValues, OwnerPanel)
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			FirstGroupStats.SumSquares = XValues(2)
 			SecondGroupStats.SumSquares = YValues(2)
 			' This step needs the SumSquares values assigned just above it.
@@ -154,17 +154,17 @@ Namespace Reporting
 
 			If RightMargin <> 0 Then
 				PlotRenderer.CreateHistogram("", RulerList(24).Values(0), CInt(RulerList(25).Values(0)), RulerList(24).Mode, CountC, FirstLabels, RankIndices(1), FirstGroupData, StringTable.GetString(917920) + FirstReportLine, FirstReportLine, OwnerPanel)
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				PlotRenderer.CreateHistogram("", RulerList(24).Values(0), CInt(RulerList(25).Values(0)), RulerList(24).Mode, CountC, FirstLabels, RankIndices(2), SecondGroupData, StringTable.GetString(917920) + SecondReportLine, SecondReportLine, OwnerPanel)
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 			End If
 
 			If PlotHeight <> 0 Then
 				PreparePlotSection()
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				SecondVariable = FirstVariable
 				PlotRenderer.CreateProbPlot(RulerList(28), RulerList(29), SecondDimension, CountC, FirstLabels, RankIndices(1), FirstGroupData, FirstReportLine, OwnerPanel, 1, 0)
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				If ThirdVariable.VarNo > 0 Then
 					FourthVariable = ThirdVariable
 					PlotRenderer.CreateProbPlot(RulerList(28), RulerList(29), SecondDimension, CountC, FirstLabels, RankIndices(2), SecondGroupData, SecondReportLine, OwnerPanel, 1, 0)
@@ -172,7 +172,7 @@ Namespace Reporting
 					FourthVariable = ThirdVariable
 					PlotRenderer.CreateProbPlot(RulerList(28), RulerList(29), SecondDimension, CountC, FirstLabels, RankIndices(2), SecondGroupData, SecondReportLine, OwnerPanel, 1, 0)
 				End If
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 			End If
 
 			If ColumnEnd <> 0 And FirstGroupStats.N > 0 And SecondGroupStats.N > 0 Then
@@ -242,7 +242,7 @@ Namespace Reporting
 					Next i
 					BoxPlotRendering.RunBoxPlotDialog(RulerList(35), BoxPlot, CountC, FirstLabels, OwnerPanel)
 				End With
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 			End If
 		End Sub
 

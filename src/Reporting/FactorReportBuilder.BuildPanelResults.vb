@@ -139,7 +139,7 @@ Partial Friend NotInheritable Class FactorReportBuilder
         ColumnWriter.AssignColumns(BreakParm, Factors, CellData, False, False, 0)
 
         ReportSettings.PageLayout.OutputWidth = 100
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         If BreakParm.NumVars = 0 Then
             ' Without break factors, fewer than two columns give no pair to compare. The sub then
@@ -151,9 +151,9 @@ Partial Friend NotInheritable Class FactorReportBuilder
             For FactorIndex = 1 To DataPointCount
                 For LevelIndex = FactorIndex + 1 To DataPointCount
                     RunMeanComparison()
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     BuildBoxPlots()
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     WriteSectionSummary()
                     ' Breaks the page after every pair except the last one. With DataPointCount =
                     ' 3 the pairs are (1,2), (1,3) and (2,3), so the break comes after the first
@@ -163,7 +163,7 @@ Partial Friend NotInheritable Class FactorReportBuilder
                         ReportPrinter.InsertPageBreakIfNeeded(HeType)
                         ReportSettings.PageLayout.CurrentPage = 0
                     End If
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 Next
             Next
         Else
@@ -171,9 +171,9 @@ Partial Friend NotInheritable Class FactorReportBuilder
                 For FirstGroupCode = 1 To BreakParm.NumBreaks
                     For SecondGroupCode = FirstGroupCode + 1 To BreakParm.NumBreaks
                         BuildFactorReport()
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         BuildBoxPlots()
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         WriteSectionSummary()
                         ' The last section is FactorIndex = DataPointCount, FirstGroupCode =
                         ' NumBreaks - 1 and SecondGroupCode = NumBreaks. Every section before it
@@ -183,7 +183,7 @@ Partial Friend NotInheritable Class FactorReportBuilder
                             ReportPrinter.InsertPageBreakIfNeeded(HeType)
                             ReportSettings.PageLayout.CurrentPage = 0
                         End If
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                     Next
                 Next
             Next

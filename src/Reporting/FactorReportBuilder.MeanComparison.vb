@@ -30,7 +30,7 @@ Partial Friend NotInheritable Class FactorReportBuilder
 #Region "Transfer the data to double array "
         For CurrentRow = StartIndex To EndIndex Step 1
             If (CurrentRow Mod 1000 = 0) Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(OwnerPanel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(CurrentRow))
             End If
 
@@ -99,7 +99,7 @@ Partial Friend NotInheritable Class FactorReportBuilder
 
         For CurrentRow = StartIndex To EndIndex Step 1
             If (CurrentRow Mod 1000 = 0) Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(OwnerPanel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(CurrentRow))
             End If
 

@@ -8,7 +8,7 @@ Namespace Reporting
 
         ''' <summary>The step before the probability plots, as the other two-sample builders take it.</summary>
         Private Sub PreparePlotSection()
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         End Sub
 
         ''' <summary>

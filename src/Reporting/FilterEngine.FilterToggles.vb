@@ -247,7 +247,7 @@ Partial Module FilterEngine
 
             If quiet = False Then
                 ' Pending messages are processed only in non-quiet mode.
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
 
             AppContext.ActiveDocument.GridForm.TableLayoutPanel1.SuspendLayout()

@@ -26,7 +26,7 @@ Partial Friend NotInheritable Class FitReportWriter
         Dim YObs, Xvalue, PredY, Weight As Double
 
         For k = 1 To d.FPT.NumObs
-            If k Mod 100 = 0 Then ProgressReporter.DoEvents2()
+            If k Mod 100 = 0 Then ProgressReporter.DoEvents()
             YObs = d.YTran(k)
             Xvalue = d.XTran(k)
             ' -1.7E+308 marks a missing value. An observation is used only if X, Y and every
@@ -119,7 +119,7 @@ Partial Friend NotInheritable Class FitReportWriter
         d.NumObs = d.N
 
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
 
         d.numXys = d.NumXs + 1
@@ -206,7 +206,7 @@ Partial Friend NotInheritable Class FitReportWriter
         Next i
 
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
 
         If Abs(d.FPT.Beta(0)) < d.FPT.Azero Then d.FPT.Beta(0) = 0

@@ -24,11 +24,11 @@ Partial Friend NotInheritable Class FitReportWriter
 			Return
 		End If
 		Do
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			' Each outer pass starts with Lambda lowered by Decrease/Increase; each failed inner
 			' try multiplies it by Increase again.
 			Iterat.Lambda = Iterat.LambdaDecrease * Iterat.Lambda / Iterat.LambdaIncrease
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			Iterat.FPT.SumSquares = Iterat.FPT.SSError
 			If Iterat.ShowIters = 1 Then
 				AddIterationLine(Iterat)
@@ -49,14 +49,14 @@ Partial Friend NotInheritable Class FitReportWriter
 				' UI events are pumped every 100 rows here and every 50 in the costlier derivative
 				' loop.
 				If Iterat.Row Mod 100 = 0 Then
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 				End If
 				ComputeResiduals(Iterat)
 			Next
 			Iterat.FPT.DerivStep = Iterat.NumEqTests * System.Math.Sqrt(Iterat.PrecDbl)
 			For Iterat.Row = 1 To Iterat.FPT.NumObs
 				If Iterat.Row Mod 50 = 0 Then
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 				End If
 				dum = Iterat.ResidTran(Iterat.Row)
 				OldBeta = Iterat.ResidRaw(Iterat.Row)
@@ -93,7 +93,7 @@ Partial Friend NotInheritable Class FitReportWriter
 			Next
 			Iterat.Iteration = Iterat.Iteration + 1
 			NoteWriter.AppendText(_panelForm.RichTextBox_Notes, ReportSettings.MessageTexts(589) + StringTable.GetString(50054) + CStr(Iterat.Iteration))
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			' An undamped copy is kept so every inner retry can rebuild the damped matrix.
 			For i = 1 To Iterat.FPT.NM
 				Iterat.Jacobian(i) = Iterat.SSCP(i)
@@ -120,7 +120,7 @@ Partial Friend NotInheritable Class FitReportWriter
 				End If
 			Next
 			Do
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				For i = 1 To Iterat.FPT.NumParms
 					j = (i * (i + 1)) / 2
 					' Diagonal damping is rebuilt from the undamped copy on every retry:
@@ -322,9 +322,9 @@ Partial Friend NotInheritable Class FitReportWriter
 			Iterat.FPT.Labels.YVar = Iterat.FPT.Labels.Y
 			Iterat.FPT.Labels.XVarDataType = CellWriter.GetDataType(Iterat.XVar)
 			Iterat.FPT.Labels.YVarDataType = CellWriter.GetDataType(Iterat.YVar)
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			GroupUpdater.DoPlot(Iterat, Iterat.XRaw, Iterat.YRaw, Sections(PlotXNo).ParagraphValues(0), _panelForm)
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 		End If
 	End Sub
 
@@ -357,9 +357,9 @@ Partial Friend NotInheritable Class FitReportWriter
 			Else
 				Iterat.FPT.Labels.YVarDataType = 0
 			End If
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			GroupUpdater.DoPlot(Iterat, Iterat.XRaw, Iterat.YTran, Sections(PlotYNo).ParagraphValues(0), _panelForm)
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 		End If
 	End Sub
 

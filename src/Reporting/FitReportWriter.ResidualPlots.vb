@@ -70,9 +70,9 @@ Partial Friend NotInheritable Class FitReportWriter
             Next row
             parms.NumRows = count
             parms.OutMsg = "-|Residual Errors| vs. X Raw"
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             Call PlotWriter2.WritePlot(parms, points, fit.FPT.NumPlots, fit.WmfName, Sections(optionsIndex).Values(0), _panelForm)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         End If
     End Sub
 
@@ -140,9 +140,9 @@ Partial Friend NotInheritable Class FitReportWriter
             Next row
             parms.NumRows = count
             parms.OutMsg = "Studentized (by s*sqrt(v)) Residual Errors (in [-1, 1]) vs. X Raw"
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             Call PlotWriter2.WritePlot(parms, points, fit.FPT.NumPlots, fit.WmfName, Sections(optionsIndex).Values(0), _panelForm)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         End If
     End Sub
 
@@ -197,9 +197,9 @@ Partial Friend NotInheritable Class FitReportWriter
             Next row
             parms.NumRows = count
             parms.OutMsg = "|Residual Errors| vs. Transformed X"
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             Call PlotWriter2.WritePlot(parms, points, fit.FPT.NumPlots, fit.WmfName, Sections(optionsIndex).Values(0), _panelForm)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         End If
     End Sub
 
@@ -236,12 +236,12 @@ Partial Friend NotInheritable Class FitReportWriter
             ' The probability plot is drawn from the sorted values; only the first count entries
             ' are sorted and used.
             Call ArraySorter.Sort(count, values)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' With no usable residuals the plot is skipped.
             If (count > 0) Then
                 Call PlotRenderer.CreateProbPlot(Sections(optionsIndex), Sections(editIndex), fit.VariableNames, fit.FPT.NumPlots, fit.WmfName, count, values, "Studentized (by s*sqrt(v)) Residual Errors (in [-1, 1]) " & fit.FPT.LabTranY, _panelForm, 1, 0.0R)
             End If
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             fit.FPT.YVar = savedYVar
         End If
     End Sub
@@ -357,7 +357,7 @@ Partial Friend NotInheritable Class FitReportWriter
                 target.XTran(row) = -1.7E+308
             End If
         Next row
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ' Only the first failing check is reported. One valid row makes the X range zero and gives
         ' 49. With no valid rows the bounds stay at their opposite extremes, so neither range
         ' check fires and 51 is reported.

@@ -18,7 +18,7 @@ Partial Friend NotInheritable Class FitReportWriter2
         Dim G(D.numXys) As Double
         For K = 1 To D.FPT.NumObs
             ' Yields to the UI every 100 observations so long fits stay responsive.
-            If K Mod 100 = 0 Then ProgressReporter.DoEvents2()
+            If K Mod 100 = 0 Then ProgressReporter.DoEvents()
 
             Y = D.YTran(K) : X = D.XTran(K)
             If X <> -1.7E+308 And Y <> -1.7E+308 Then
@@ -87,7 +87,7 @@ Partial Friend NotInheritable Class FitReportWriter2
             End If
         Next K
         D.NumObs = D.N
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         D.numXys = D.NumXs + 1
         ReDim D.FPT.Beta(D.numXys), D.FPT.Gradient(M)
 
@@ -149,7 +149,7 @@ Partial Friend NotInheritable Class FitReportWriter2
             If Math.Abs(D.FPT.Beta(K)) < D.FPT.Azero Then D.FPT.Beta(K) = 0.0
             D.FPT.Beta(0) = D.FPT.Beta(0) - D.Jacobian(K) * D.FPT.Beta(K)
         Next K
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         If Math.Abs(D.FPT.Beta(0)) < D.FPT.Azero Then D.FPT.Beta(0) = 0.0
         ReDim D.SSCP(0), D.Jacobian(0)
         ReDim D.FPT.Gradient(0)

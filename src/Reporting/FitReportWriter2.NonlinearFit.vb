@@ -55,12 +55,12 @@ Namespace Reporting
 
                 'reset lambda
 Var01:
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 ' This line runs on entry and after every accepted step. With LambdaDecrease 0.4
                 ' and LambdaIncrease 10, lambda 0.01 becomes 0.0004.
                 .Lambda = .LambdaDecrease * .Lambda / .LambdaIncrease
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 ' SumSquares keeps the last accepted sum of squares, and SSError holds the trial
                 ' value it is compared with.
@@ -91,14 +91,14 @@ Var01:
                     For .Row = 1 To .FPT.NumObs
                         ' DoEvents runs every 100 rows here and every 50 below to keep the form
                         ' responsive during long passes.
-                        If .Row Mod 100 = 0 Then ProgressReporter.DoEvents2()
+                        If .Row Mod 100 = 0 Then ProgressReporter.DoEvents()
                         ComputeResiduals(Fit)
                     Next
                     'Calculate Residuals
                     .FPT.DerivStep = .NumEqTests * Math.Sqrt(.PrecDbl)
 
                     For .Row = 1 To .FPT.NumObs
-                        If .Row Mod 50 = 0 Then ProgressReporter.DoEvents2()
+                        If .Row Mod 50 = 0 Then ProgressReporter.DoEvents()
 
                         'calculate only once
                         du = .ResidTran(.Row)
@@ -163,7 +163,7 @@ Var01:
                     .Iteration = .Iteration + 1
                     NoteWriter.AppendText(_panelForm.RichTextBox_Notes, _
                         ReportSettings.MessageTexts(589) & StringTable.GetString(50054) & .Iteration)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
 
                     'copy the .Jacobian, since it'll be modified before
                     'the inversion and solution step
@@ -207,7 +207,7 @@ Var01:
                     Next
 
                     Do
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
 
                         'add the diagonal elements to the sscp matrix
                         For j = 1 To .FPT.NumParms
@@ -539,10 +539,10 @@ Var01:
                 Fit.FPT.Labels.XVarDataType = CellWriter.CVarPtrData(Fit.XVar)
                 Fit.FPT.Labels.YVarDataType = CellWriter.CVarPtrData(Fit.YVar)
 
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 'Print the plot
                 GroupUpdater.Ldmain3(Fit, Fit.XRaw, Fit.YRaw, Cells(EstInd).Values(0), _panelForm)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
             End If
 
@@ -578,10 +578,10 @@ Var01:
                 Fit.FPT.Labels.XVarDataType = CType(If(Fit.FPT.XTransNo = 6, CInt(CellWriter.CVarPtrData(Fit.XVar)), 0), DataTypes.DataKind)
                 Fit.FPT.Labels.YVarDataType = CType(If(Fit.FPT.YTransNo = 6, CInt(CellWriter.CVarPtrData(Fit.YVar)), 0), DataTypes.DataKind)
 
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 'Print the plot
                 GroupUpdater.Ldmain3(Fit, Fit.XRaw, Fit.YTran, Cells(EstInd).Values(0), _panelForm)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
             End If
 

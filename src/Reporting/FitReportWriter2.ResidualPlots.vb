@@ -80,11 +80,11 @@ Partial Friend NotInheritable Class FitReportWriter2
     SPin.OutMsg = StringTable.GetString(935682)
 
     'Set up the plot frame.
-    ProgressReporter.DoEvents2()
+    ProgressReporter.DoEvents()
 
     'Do the plot
     PlotWriter2.WritePlot(SPin, PlotData, FitType3.FPT.NumPlots, FitType3.WmfName, Cells(TmpPlotNum).Op(0), _panelForm)
-    ProgressReporter.DoEvents2()
+    ProgressReporter.DoEvents()
   End Sub
 
   Private Sub ShowTransformedResidualPlot(ByVal PlotNum As Integer, ByVal PlotNum2 As Integer, ByRef FitType3 As FitModels.CFitType)
@@ -164,11 +164,11 @@ Partial Friend NotInheritable Class FitReportWriter2
     SPIN.OutMsg = StringTable.GetString(1241953)
 
     'Set up the plot frame.
-    ProgressReporter.DoEvents2()
+    ProgressReporter.DoEvents()
 
     'Do the plot
     PlotWriter2.WritePlot(SPIN, PlotData, FitType3.FPT.NumPlots, FitType3.WmfName, Cells(PlotNum).Op(0), _panelForm)
-    ProgressReporter.DoEvents2()
+    ProgressReporter.DoEvents()
   End Sub
 
   Private Sub PlotResiduals(ByVal PlotNum As Integer, ByVal PlotNum2 As Integer, ByRef FitType3 As FitModels.CFitType)
@@ -230,11 +230,11 @@ Partial Friend NotInheritable Class FitReportWriter2
     SPIN.OutMsg = StringTable.GetString(926014)
 
     'Set up the plot frame.
-    ProgressReporter.DoEvents2()
+    ProgressReporter.DoEvents()
 
     'Do the plot
     PlotWriter2.WritePlot(SPIN, PlotData, FitType3.FPT.NumPlots, FitType3.WmfName, Cells(PlotNum).Op(0), _panelForm)
-    ProgressReporter.DoEvents2()
+    ProgressReporter.DoEvents()
   End Sub
   Private Sub ShowSpreadLocationPlot(ByVal PlotNum As Integer, ByVal PlotNum2 As Integer, ByRef FitType3 As FitModels.CFitType)
     Dim ChkPred As Double
@@ -279,12 +279,12 @@ Partial Friend NotInheritable Class FitReportWriter2
     ' The probability plot needs the n standardized values in ascending order. Only rows with a
     ' positive divisor were collected, so n can be smaller than the number of observations.
     ArraySorter.Sort(n, Y)
-    ProgressReporter.DoEvents2()
+    ProgressReporter.DoEvents()
     ' With no usable standardized values, no plot is drawn.
     If n > 0 Then
       PlotRenderer.CreateProbPlot(Cells(PlotNum), Cells(PlotNum2), FitType3.VariableNames, FitType3.FPT.NumPlots, FitType3.WmfName, n, Y, StringTable.GetString(1241928) & FitType3.FPT.LabTranY, _panelForm, 1, 0)
     End If
-    ProgressReporter.DoEvents2()
+    ProgressReporter.DoEvents()
     FitType3.FPT.YVar = YVarList
   End Sub
 
@@ -386,7 +386,7 @@ Partial Friend NotInheritable Class FitReportWriter2
       End If
     Next i
 
-    ProgressReporter.DoEvents2()
+    ProgressReporter.DoEvents()
 
     ' Order matters here. With no valid rows, each min/max pair keeps its opposite starting
     ' extremes, so they never compare equal, and only the n = 0 test catches that case. A single

@@ -28,7 +28,7 @@ Partial Friend NotInheritable Class GridBuilder
 
             ' Every 1000 rows the UI gets a turn and the panel gets a progress note.
             If (_criticalSection Mod 1000) = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(_criticalSection))
             End If
 

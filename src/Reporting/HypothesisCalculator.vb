@@ -258,7 +258,7 @@ Module HypothesisCalculator
         Dim cells() As Integer = {0, row.Successes1, row.Failures1, row.Successes2, row.Failures2}
         Dim n1 As Double = cells(1) + cells(2), n2 As Double = cells(3) + cells(4)
         If n1 <= 0 OrElse n2 <= 0 OrElse rows Is Nothing OrElse testNumber > rows.GetUpperBound(0) Then Return
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         Dim p1 As Double = cells(1) / n1, p2 As Double = cells(3) / n2
         Dim pooled As Double = (cells(1) + cells(3)) / (n1 + n2)
         Select Case testNumber

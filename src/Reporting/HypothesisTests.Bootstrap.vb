@@ -36,7 +36,7 @@ Namespace Reporting
                 If D.Boot.j Mod 100 = 0 Then
                     With Frm
                         NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(935494) & D.Boot.j)
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                     End With
                 End If
             Next D.Boot.j
@@ -84,7 +84,7 @@ Namespace Reporting
                 If D.Boot.j Mod 100 = 0 Then
                     With Frm
                         NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(935494) & D.Boot.j)
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                     End With
                 End If
             Next D.Boot.j

@@ -143,7 +143,7 @@ Public Sub ComputeMannWhitney(ByRef d As Boundaries.MannWhitneytype)
             For m1 = 1 To d
                 ' Every 10000 items, the UI is pumped and a progress note is appended.
                 If m1 Mod 10000 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
                 If m1 Mod 10000 = 0 Then NoteWriter.AppendText(n.RichTextBox_Notes, StringTable.GetString(570922) & CStr(m1))
 
@@ -158,7 +158,7 @@ Public Sub ComputeMannWhitney(ByRef d As Boundaries.MannWhitneytype)
                 Next
 
             Next
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             'loop to calculate means from sum of X^K/M
             For m3 = 2 To i

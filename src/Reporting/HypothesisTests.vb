@@ -60,7 +60,7 @@ Partial Module HypothesisTests
             Loop
             ' Every 100 samples a progress note is appended and events are pumped, so the window
             ' stays responsive during long runs.
-            If settings.Boot.j Mod 100 = 0 Then NoteWriter.AppendText(panel.RichTextBox_Notes, StringTable.GetString(935494) & CStr(settings.Boot.j)) : ProgressReporter.DoEvents2()
+            If settings.Boot.j Mod 100 = 0 Then NoteWriter.AppendText(panel.RichTextBox_Notes, StringTable.GetString(935494) & CStr(settings.Boot.j)) : ProgressReporter.DoEvents()
             settings.Boot.j = settings.Boot.j + 1
         Loop
         settings.Boot.T2B.Diff.Min = -1.7E+308
@@ -93,7 +93,7 @@ Partial Module HypothesisTests
                 ComputeRedoMean(sampleSize, sampleIndices, settings)
                 redo = redo + 1
             Loop
-            If settings.Boot.j Mod 100 = 0 Then NoteWriter.AppendText(panel.RichTextBox_Notes, StringTable.GetString(935494) & CStr(settings.Boot.j)) : ProgressReporter.DoEvents2()
+            If settings.Boot.j Mod 100 = 0 Then NoteWriter.AppendText(panel.RichTextBox_Notes, StringTable.GetString(935494) & CStr(settings.Boot.j)) : ProgressReporter.DoEvents()
             settings.Boot.j = settings.Boot.j + 1
         Loop
         settings.Boot.T2B.Diff.Min = -1.7E+308
@@ -225,7 +225,7 @@ Partial Module HypothesisTests
         obs = 1
         Do While obs <= control.Nobs
             ' Events are pumped every 200 observations to keep the window responsive.
-            If obs Mod 200 = 0 Then ProgressReporter.DoEvents2()
+            If obs Mod 200 = 0 Then ProgressReporter.DoEvents()
             With data(obs)
                 For row = 1 To control.NumXs
                     deviations(row) = MathHelper.AddValues(.X(row), -control.G(.Ng).Mean(row))
@@ -268,7 +268,7 @@ Partial Module HypothesisTests
                 Next col
             Next row
         Next grp
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         Charting.PoolCovariance(control.NumXs, control.G, control.t2)
         Charting.InvertCovariance(control.NumXs, control.G, control.t2)
         Charting.ComputeT2(control.NumXs, control.G, control.t2, control.T2O)

@@ -242,10 +242,10 @@ Partial Friend NotInheritable Class ImportForm
 
                 ' Pending paint messages are processed before and after the load so the progress
                 ' panel is drawn. The wizard is hidden before the result message is shown.
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 LoadFile(False)
                 Me.Hide()
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 ' HasError is read after LoadFile to choose between the success message and the
                 ' failure message.

@@ -15,7 +15,7 @@ Partial Friend NotInheritable Class ImportForm
                 ' Layout is resumed while pending events run and then suspended again for the bulk
                 ' load.
                 AppContext.ActiveDocument.GetDataWindow().GetGrid().ResumeLayout()
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 AppContext.ActiveDocument.GetDataWindow().GetGrid().SuspendLayout()
                 _reader.OpenFile(FileHelper.FileMode.Input, _filePath, False)
                 AppContext.ActiveDocument.GetDataWindow().SetColumnCount(_varCount, 256)

@@ -172,7 +172,7 @@ Partial Friend NotInheritable Class ImportForm
                     ' new columns before layout is suspended again for the row read.
                     AppContext.ActiveDocument.GetDocument().GetDataSheet().ResumeLayout()
 
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
 
                     AppContext.ActiveDocument.GetDocument().GetDataSheet().SuspendLayout()
                     Call ReadImportData(False)

@@ -12,7 +12,7 @@ Partial Friend NotInheritable Class ImportForm
     If bReadVarNames = False Then
       ' Let the grid repaint once, then keep it suspended during the load.
       AppContext.ActiveDocument.Spreadsheet.Grid.ResumeLayout()
-      ProgressReporter.DoEvents2()
+      ProgressReporter.DoEvents()
       AppContext.ActiveDocument.Spreadsheet.Grid.SuspendLayout()
       Me._reader.OpenFile(FileHelper.FileMode.Input, Me._filePath, False)
       System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
@@ -228,7 +228,7 @@ Partial Friend NotInheritable Class ImportForm
     If Me._trimValues = False Then
       Me.Label_ImportProgress.Text = s
       SeriesBuilder.ShowWaitCursor()
-      ProgressReporter.DoEvents2()
+      ProgressReporter.DoEvents()
       Me.Label_ImportProgress.Refresh()
       Me.ProgressBar2.Refresh()
     Else

@@ -151,7 +151,7 @@ Module KMedoidsClustering
             'Entities not yet chosen as medoids
             'Compute the gain in choosing each of them as the next medoid
             For medoid = 1 To model.NumRows
-                If (medoid Mod 4 = 0) Then ProgressReporter.DoEvents2()
+                If (medoid Mod 4 = 0) Then ProgressReporter.DoEvents()
                 If isMedoid(medoid) = 0 Then
                     'Calculate the gain in choosing this entity where it is not a medoid
                     gain(medoid) = 0
@@ -224,7 +224,7 @@ Module KMedoidsClustering
                 nearest(entity) = (1.1 * model.MaxDistance) + 1.0
                 secondNearest(entity) = (1.1 * model.MaxDistance) + 1.0
 
-                If (entity Mod 10 = 0) Then ProgressReporter.DoEvents2()
+                If (entity Mod 10 = 0) Then ProgressReporter.DoEvents()
                 For medoid = 1 To model.NumRows
                     If isMedoid(medoid) = 1 Then
 
@@ -251,7 +251,7 @@ Module KMedoidsClustering
             bestChange = 1.0
             For candidate = 1 To model.NumRows
                 If (candidate Mod 2 = 0) Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
                 If (isMedoid(candidate) = 0) Then
                     For medoid = 1 To model.NumRows
@@ -316,7 +316,7 @@ Module KMedoidsClustering
 
         'Assign entities to clusters
         For entity = 1 To model.NumRows
-            If (entity Mod 10 = 0) Then ProgressReporter.DoEvents2()
+            If (entity Mod 10 = 0) Then ProgressReporter.DoEvents()
             ' The strict comparison below gives ties to the lowest cluster number.
             bestDistance = model.MaxDistance + 1
             For candidate = 1 To model.NumClusters

@@ -59,7 +59,7 @@ Module LifeTableCalculator
         For randIndex = 2 To kmData.NMC
             If randIndex Mod 10 = 0 Then
                 NoteWriter.AppendText(panel.RichTextBox_Notes, StringTable.GetString(1087690) & randIndex)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
             randData.N = totalRows
             For position = 1 To totalRows
@@ -187,7 +187,7 @@ Module LifeTableCalculator
         For randIndex = 2 To regData.NRandTest
             If randIndex Mod 200 = 0 Then
                 NoteWriter.AppendText(panel.RichTextBox_Notes, StringTable.GetString(1076053) & randIndex)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
             FitWeightedSlope(slope, CInt(regData.N), regData.NoInt, xValues, yValues, weights, order, randomKeys)
             ' FitWeightedSlope returns the sentinel only when the x spread is at or below Epsilon.

@@ -84,7 +84,7 @@ Friend NotInheritable Class LinkageBatchRunner
                 If SpecModel.SigRegModel.Terms(ic).NumVars > 0 Then
                     Expr = StringTable.GetString(1131740) & SpecModel.SigRegModel.Terms(ic).NameCase
                     NoteWriter.AppendText(Panel.RichTextBox_Notes, Expr)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
 
                     ' Alpha is set after PrepareTermTest, so each test uses SigAlpha.
                     ModelHelpers.PrepareTermTest(ic, SpecModel.SigRegModel)

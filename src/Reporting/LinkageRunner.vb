@@ -101,7 +101,7 @@ Friend NotInheritable Class LinkageRunner
                     Expr = StringTable.GetString(1131740) & SpecModel.SigRegModel.Terms(ic).NameCase
                     NoteWriter.AppendText(Panel.RichTextBox_Notes, Expr)
 
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
 
                     ' Alpha is set after PrepareTermTest, so TestParameter always uses SigAlpha
                     ' whatever the preparation left.

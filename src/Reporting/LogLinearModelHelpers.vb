@@ -368,7 +368,7 @@ Module LogLinearModelHelpers
         For obsIndex = 1 To data.NumObs
             ' The UI is yielded to every 50 observations.
             If (obsIndex) Mod 50 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
             actualGroup = obs(obsIndex).CI(0)
             If actualGroup > 0 Then
@@ -619,7 +619,7 @@ Module LogLinearModelHelpers
         ' Expansion repeats until a pass leaves the model string unchanged, or until ParseGroup
         ' returns status <= 0.
         Do
-            If ReportSettings.ShowProgress Then ProgressReporter.DoEvents2()
+            If ReportSettings.ShowProgress Then ProgressReporter.DoEvents()
             newModel = Algorithms.ParseGroup(model.OutModel, model.MaxOrder, status, model.FormError)
             If Len(model.FormError) > 0 Then Return
             newModel = Algorithms.RemoveInnermostBrackets(newModel)
@@ -730,7 +730,7 @@ Module LogLinearModelHelpers
 
         'STORE MODEL FROM ORDERED DATA AND REMOVE DUPLICATES
 
-        If ReportSettings.ShowProgress Then ProgressReporter.DoEvents2()
+        If ReportSettings.ShowProgress Then ProgressReporter.DoEvents()
         For termIndex = 1 To numTerms
             If termIndex = 1 Then
                 model.OutModel = uniqueTerms(termIndex)
@@ -1203,7 +1203,7 @@ Module LogLinearModelHelpers
         finished = 0
 
         Do
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             If data.HideNotes = 0 Then
                 NoteWriter.AppendText(panel.RichTextBox_Notes, StringTable.GetString(567918) + subModel.Model + StringTable.GetString(949786) + CStr(subModel.Iterations))
             End If

@@ -42,7 +42,7 @@ Namespace Reporting
             b.VaryingRows = 0
             For row = b.StartRow To b.FinishRow
                 If row Mod 1000 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     With o
                         NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(570922) & row)
                     End With
@@ -335,7 +335,7 @@ Namespace Reporting
             Next i
 
             Do
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 criterion = 0
                 For j = 1 To b.NumFactors
                     colSum = 0
@@ -582,7 +582,7 @@ Namespace Reporting
             b.LogDetValid = 1
             b.LogDeterminant = 0
             b.SumEigenvalues = 0
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             For i = 1 To b.NVars
                 ' For FactorMethod 0, an eigenvalue within Epsilon2 of zero is set to 0, and a
@@ -686,7 +686,7 @@ Namespace Reporting
                 Next i
             End If
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ' Keeps an unrotated copy before DiagonalizeJacobi changes loadings in place.
             ReDim loadingsCopy(b.NVars, b.NumFactors)
@@ -715,7 +715,7 @@ Namespace Reporting
                 Next j
             Next i
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             For i = 1 To b.NVars
                 For j = 1 To b.NVars
@@ -764,7 +764,7 @@ Namespace Reporting
                 Next j
             Next i
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ' Only the leading NumFactors block is overwritten, with column cross-products of the
             ' final loadings.
@@ -791,7 +791,7 @@ Namespace Reporting
                 ByRef unrotated(,) As Double, _
                 ByRef rotated(,) As Double)
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             Dim det As Double
             Dim pivot As Double
@@ -857,7 +857,7 @@ Namespace Reporting
                 Next i
             End If
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ' work is reused to return the loadings that match the rotation choice.
             For i = 1 To b.NVars
@@ -870,7 +870,7 @@ Namespace Reporting
                 Next j
             Next i
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
         End Sub
 
@@ -940,7 +940,7 @@ Namespace Reporting
                     NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(1028376) & iteration)
                 End With
 
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 b.CurrentIteration = iteration
 
@@ -1016,7 +1016,7 @@ Namespace Reporting
                 Next i
             End If
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             'Convert to correlation matrix if necessary
             If b.CorrMatFlag = 1 Then
@@ -1057,7 +1057,7 @@ Namespace Reporting
                 Next i
             End If
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ReDim corrCopy(b.NVars, b.NVars)
 
@@ -1079,7 +1079,7 @@ Namespace Reporting
                 Next j
             Next i
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             If crossDiag <> 0 Then
                 ' This is the root of the off-diagonal sum of squares over the sum of products of
@@ -1151,7 +1151,7 @@ Namespace Reporting
 
             For jj = ap To jp
                 If jj Mod 50 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     With o
                         NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(1181998) & jj)
                     End With
@@ -1392,7 +1392,7 @@ Namespace Reporting
             ' StartRow is not used.
             For row = 1 To b.NVars
                 If row Mod 10 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
 
                 diag = row

@@ -351,7 +351,7 @@ Module MatrixInversion
 		determinant = 1.0#
 		For pivot = 1 To size
 			If pivot Mod 100 = 0 Then
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 			End If
 			pivotValue = result(pivot, pivot)
 			' The cut-off uses the diagonal of source, not the partly reduced one. A source

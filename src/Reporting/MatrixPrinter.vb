@@ -92,7 +92,7 @@ Namespace Reporting
 
             If zeroSmall = 0 Then
                 For row = firstRow To lastRow
-                    If (row Mod 500) = 0 Then ProgressReporter.DoEvents2()
+                    If (row Mod 500) = 0 Then ProgressReporter.DoEvents()
                     For col = firstCol To lastCol
                         target(row, col) = source(row, col)
                     Next col
@@ -100,7 +100,7 @@ Namespace Reporting
             Else
                 'Zero out very small elements
                 For row2 = firstRow To lastRow
-                    If (row2 Mod 500) = 0 Then ProgressReporter.DoEvents2()
+                    If (row2 Mod 500) = 0 Then ProgressReporter.DoEvents()
                     For col2 = firstCol To lastCol
                         ' With zeroSmall non-zero, entries below ReportSettings.Epsilon in
                         ' absolute value are set to 0 in source as well as in target, so the
@@ -149,7 +149,7 @@ Namespace Reporting
             he.FirstSectionTitle = 1
 
             For rowStart = 1 To pt.NumRows Step pt.MaxRows        'Positioned down the page
-                If (rowStart Mod 10) = 0 Then ProgressReporter.DoEvents2()
+                If (rowStart Mod 10) = 0 Then ProgressReporter.DoEvents()
                 lastRow = rowStart + pt.MaxRows - 1
                 If lastRow > pt.NumRows Then lastRow = pt.NumRows
                 For colStart = 1 To pt.NumColumns Step pt.MaxColumns         'Positioned across the page
@@ -226,7 +226,7 @@ Namespace Reporting
 
                     'Set up the values
                     For row = rowStart To lastRow
-                        If (row Mod 10) = 0 Then ProgressReporter.DoEvents2()
+                        If (row Mod 10) = 0 Then ProgressReporter.DoEvents()
                         ' colIndex restarts on every row of every chunk, so ColFormat is indexed
                         ' by position on the page, not by matrix column. With MaxColumns 4, matrix
                         ' column 6 uses ColFormat(2).
@@ -998,7 +998,7 @@ Restart:
                     End If
                     ReportPrinter.ApplyTabStops(pt.DataRuler, he)
                     For row = rowStart To Math.Min(lastRow, rowStart + rowsPerChunk - 1)
-                        If (row Mod 10) = 0 Then ProgressReporter.DoEvents2()
+                        If (row Mod 10) = 0 Then ProgressReporter.DoEvents()
                         ' The row above the totals is underlined when asked for.
                         he.Underline = If(pt.UnderlineNextToLast <> 0 AndAlso totalCol > 0 AndAlso row = pt.NumRows * Math.Max(1, pt.RowsPerCell) + 1, -1, 0)
                         WriteMatrixRow(pt, extra, table, row, first, last, totalCol, he)
@@ -1378,7 +1378,7 @@ Restart:
             Dim factor, sum As Double
             Dim row, col, k, k2 As Integer
             For row = 1 To size
-                If size > 10 Then ProgressReporter.DoEvents2()
+                If size > 10 Then ProgressReporter.DoEvents()
                 For col = row To size
                     sum = 0
                     For k = 1 To rows
@@ -1693,7 +1693,7 @@ Restart:
             Dim pivot, factor As Double
             Dim k, col, row, col2, k2 As Integer
             For k = 1 To size
-                If (k Mod 20) = 0 Then ProgressReporter.DoEvents2()
+                If (k Mod 20) = 0 Then ProgressReporter.DoEvents()
                 pivot = a(k, k)
                 ' Only a positive pivot above ReportSettings.Epsilon is used. A zero or negative
                 ' pivot is treated as singular, so the input should be positive semidefinite, such
@@ -1743,7 +1743,7 @@ Restart:
             determinant = 1
             If mode = 0 Then
                 For k = 1 To size
-                    If (k Mod 100) = 0 Then ProgressReporter.DoEvents2()
+                    If (k Mod 100) = 0 Then ProgressReporter.DoEvents()
                     pivot = result(k, k)
                     ' The tolerance is relative to the original diagonal. With source(k, k) = 400
                     ' the pivot must exceed 400 * Epsilon in absolute value. A diagonal below
@@ -1967,7 +1967,7 @@ Restart:
             Dim offset, block As Integer
             Dim best As Integer
             Dim maxIterations As Integer = 200
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             Dim largest As Double
             Dim row, col, row2, col2, k, k2, k3 As Integer
 
@@ -1995,11 +1995,11 @@ Restart:
             ' Up to 200 QL steps are allowed per eigenvalue. Past that, RunQRIteration returns
             ' early with no error, and the values not yet converged are sorted as they stand.
             RunQRIteration(size, maxIterations, values, vectors, work)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             'Sort the eigenvalues and vectors
             For k = 1 To size - 1
-                If (k Mod 4) = 0 Then ProgressReporter.DoEvents2()
+                If (k Mod 4) = 0 Then ProgressReporter.DoEvents()
                 best = k
                 largest = values(k)
                 For k2 = k + 1 To size
@@ -2038,7 +2038,7 @@ Restart:
                 Next k
                 offDiag(size) = 0
                 For l = 1 To size
-                    If (l Mod 4) = 0 Then ProgressReporter.DoEvents2()
+                    If (l Mod 4) = 0 Then ProgressReporter.DoEvents()
                     iteration = 0
                     Do
                         found = -1
@@ -2128,7 +2128,7 @@ Restart:
 
             If size > 1 Then
                 For row = size To 2 Step -1
-                    If (row Mod 4) = 0 Then ProgressReporter.DoEvents2()
+                    If (row Mod 4) = 0 Then ProgressReporter.DoEvents()
                     prev = row - 1
                     h = 0
                     scale = 0
@@ -2220,7 +2220,7 @@ Restart:
                     Next col
                 End If
             Next row
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         End Sub
 
         ''' <summary>
@@ -2426,7 +2426,7 @@ Restart:
                 he.FirstSectionTitle = 1
 
                 For rowStart = 1 To NumRows Step MaxRows        'Positioned down the page
-                    If (rowStart Mod 10) = 0 Then ProgressReporter.DoEvents2()
+                    If (rowStart Mod 10) = 0 Then ProgressReporter.DoEvents()
                     lastRow = rowStart + MaxRows - 1
                     If lastRow > NumRows Then lastRow = NumRows
                     For colStart = 1 To NumColumns Step MaxColumns         'Positioned across the page
@@ -2495,7 +2495,7 @@ Restart:
                         ReportPrinter.ApplyTabStops(DataRuler, he)
 
                         For row = rowStart To lastRow
-                            If (row Mod 10) = 0 Then ProgressReporter.DoEvents2()
+                            If (row Mod 10) = 0 Then ProgressReporter.DoEvents()
                             colIndex = 0
                             ReportPrinter.AppendSectionHeader(0, rowLabels(row), 0, he)
                             If FixedColumn <> 0 Then
@@ -2565,7 +2565,7 @@ Restart:
                 he.FirstSectionTitle = 1
 
                 For rowStart = 1 To NumRows Step MaxRows        'Positioned down the page
-                    If (rowStart Mod 10) = 0 Then ProgressReporter.DoEvents2()
+                    If (rowStart Mod 10) = 0 Then ProgressReporter.DoEvents()
                     lastRow = rowStart + MaxRows - 1
                     If lastRow > NumRows Then lastRow = NumRows
                     For colStart = 1 To NumColumns Step MaxColumns         'Positioned across the page
@@ -2636,7 +2636,7 @@ Restart:
 
                         'Set up the values
                         For row = rowStart To lastRow
-                            If (row Mod 10) = 0 Then ProgressReporter.DoEvents2()
+                            If (row Mod 10) = 0 Then ProgressReporter.DoEvents()
                             colIndex = 0
                             ReportPrinter.AppendStyledSegment(1, segment, rowLabels(row), 0, he)
                             If FixedColumn <> 0 Then

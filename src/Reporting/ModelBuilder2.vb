@@ -990,7 +990,7 @@ Namespace Reporting
 			For ncur = 1 To mr.NumRows.Total
 				' Every 20 rows, pending UI events are processed and progress is noted.
 				If ncur Mod 20 = 0 Then
-					Call ProgressReporter.DoEvents2()
+					Call ProgressReporter.DoEvents()
 					With oForm : Call NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(920181) & CStr(ncur)) : End With
 				End If
 				If FilterEngine.IsRowAllowed(ncur) Then
@@ -1257,7 +1257,7 @@ Namespace Reporting
 					mr.Warning = StringTable.GetString(1167825) & mr.Mdl.XLab(j) & StringTable.GetString(1167876)
 				End If
 			Next i
-			Call ProgressReporter.DoEvents2()
+			Call ProgressReporter.DoEvents()
 			' RSquare is the last cumulative value Sm, so it can only be set after the loop above
 			' has added every IncSeqSS. It must also come before the partial R² loop, which reads
 			' it.
@@ -1281,7 +1281,7 @@ Namespace Reporting
 				End If
 				mr.Mat.PartialCorr(j) = Math.Sqrt(mr.PartialRSquare) * Math.Sign(mr.Mat.Beta(j))
 			Next i
-			Call ProgressReporter.DoEvents2()
+			Call ProgressReporter.DoEvents()
 			mr.SSError = mr.Mat.A(mr.NNr, mr.NNc) : mr.MSError = mr.Si : mr.RootMSE = Math.Sqrt(mr.Si)
 			' The model mean square divides by NAX, which is also the numerator degrees of freedom
 			' of the F test below.

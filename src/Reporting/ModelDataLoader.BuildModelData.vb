@@ -73,7 +73,7 @@ Partial Module ModelDataLoader
 
 		For row = 1 To analysis.MxM.NumRows.Total
 			If (row Mod 100) = 0 Then
-				Call ProgressReporter.DoEvents2()
+				Call ProgressReporter.DoEvents()
 				NoteWriter.AppendText(panel.RichTextBox_Notes, StringTable.GetString(920181) & row)
 			End If
 			If FilterEngine.IsRowAllowed(row) Then

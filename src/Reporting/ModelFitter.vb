@@ -99,7 +99,7 @@ Module ModelFitter
         Dim limit As Integer = If(model.Upper >= 1, CInt(model.Upper), 50)
         Dim tolerance As Double = If(model.Delta > 0, model.Delta, 0.00000001)
         For iterations = 1 To limit
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             Dim score(m) As Double
             Array.Clear(info, 0, info.Length)
             For r As Integer = 1 To model.CountType.Total

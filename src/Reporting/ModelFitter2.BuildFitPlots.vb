@@ -64,7 +64,7 @@ Partial Friend NotInheritable Class ModelFitter2
         ' handler.
         On Error GoTo ErrorSub
         Call ValueTools.LoadProcedureText(procedureId, Messages)
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
 
         '---------------------------------------------------------------------------
         'Get global variable values from Dialog Screen for computations
@@ -124,7 +124,7 @@ Partial Friend NotInheritable Class ModelFitter2
         VerboseLevel = ScoreItems(56).ParagraphValues(0)
         LoopMaxA = ScoreItems(57).ParagraphValues(0)
         ReportLineCount = ScoreItems(58).ParagraphValues(0)
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
 
         '--------------------------------------------------------------------------
         FitParameters.FPT.Alpha = MathHelper.ReadDouble(ScoreItems(54).ParagraphValues(0))
@@ -160,17 +160,17 @@ Partial Friend NotInheritable Class ModelFitter2
         ReDim FitParameters.FPT.Beta(DisplayCount)
         ReDim StartBeta(DisplayCount)
         ReDim FitParameters.FPT.FixedBound(DisplayCount)
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
         Call InitializeVariables() 'Initialize_Parms_and_Roles()
         ' These steps report failure through ErrorMessage rather than by raising an error, so each
         ' one must be followed by this check.
         If Len(ErrorMessage) > 0 Then GoTo ErrorSub1
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
         Call BuildModelTerms() 'Get_IV_and_Set_Roles()
         If Len(ErrorMessage) > 0 Then GoTo ErrorSub1
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
         Call CurveFitRoutines.PrepareFitData(FitParameters.FPT, ValueTypes, TableCells, YValues, PrevBeta, CorrelationMatrix, XValues, YObserved, XData, HessianDiag, ScratchVector, ReportPage) 'Check_Calculations()
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
         ' PrepareFitData returns 0 in ReportPage when the data is usable. A positive value is the
         ' Messages index of the error text to show.
         If ReportPage > 0 Then 'OK flag returned
@@ -184,7 +184,7 @@ Partial Friend NotInheritable Class ModelFitter2
         ' paths jump past this point.
         Call ReportPrinter.ResetDocument(ReportWriter) 'Initialize TextControl, Clean Error Strings, Misc. Tasks
         Call DefineRulers() 'Label Line 1-4
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
         ReportSettings.PageLayout.PageBreakFlag = -1
         ReportWriter.Ptt.Title = Messages(1)
         ReportWriter.Ptt.Line1a = Messages(16)
@@ -192,33 +192,33 @@ Partial Friend NotInheritable Class ModelFitter2
         IterationCount = 0
         ReportWriter.FirstSectionTitle = 1
         Call WriteSummary()  'Initialize_Output_Table()
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
 
         InitialStep = 0 'Initialize Conduit Parms
 
         Call ApplyParameterBounds() 'Initialize_Transform_Parms()
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
 
         Call RunNonlinearFit()  'Transform_IV_DV_to_Match_Plot_Scale()
         If Len(ErrorMessage) > 0 Then GoTo ErrorSub1
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
         Call CurveFitRoutines.ComputeStatisticsFromMatrix(FitParameters.FPT, RawCovariance, FitParameters.FPT.CorrInv, PriorSolution, JacobianColumn, FitParameters.FPT.FixedBound, GradientVector, Direction) 'Compute_Landing_Estimates()
 
         Call BuildEquationText() 'Get messages on convergence
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
 
         Call WriteResultsReport() 'Output_Iteration_Criteria()
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
 
         'Print parameter Estimates.
         Call WriteMatrixSection() 'Output_Parameter_Estimates()
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
 
         Call WriteFitReport() 'Output_Sector_and_Plot_of_Roles()
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
 
         Call ComputeSeriesValues() 'Output_Analysis_Details()
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
         Dim stepPlotItem As Integer
         Dim residualPlotItem As Integer
         ' Each plot reads its own output flag from a dialog item, and the interactive-edit flag
@@ -242,7 +242,7 @@ Partial Friend NotInheritable Class ModelFitter2
             FitParameters.FPT.Labels.YVarDataType = CellWriter.GetDataKind(ModelIndex)
             Call GroupUpdater.WriteSubfunctionPlot(FitParameters, HessianDiag, ScratchVector, ScoreItems(stepPlotItem).ParagraphValues(0), OwnerPanel)
         End If
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
         If PrintColumn <> 0 Then 'Residual Scatterplot Subfunctions
 
             residualPlotItem = 68
@@ -266,7 +266,7 @@ Partial Friend NotInheritable Class ModelFitter2
             FitParameters.FPT.Labels.YVarDataType = CType(If(FitParameters.FPT.YTransNo = 6, CInt(CellWriter.GetDataKind(ModelIndex)), 0), DataTypes.DataKind)
             Call GroupUpdater.WriteSubfunctionPlot(FitParameters, HessianDiag, XData, ScoreItems(residualPlotItem).ParagraphValues(0), OwnerPanel)
         End If 'Residual Scatterplot Subfunction
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
         If PageIndex <> 0 Then 'Plot Estimates Subfunctions
             Dim estimatePlotItem As Integer
             estimatePlotItem = 128
@@ -323,7 +323,7 @@ Partial Friend NotInheritable Class ModelFitter2
             estimateParms.OutMsg = StringTable.GetString(935682)
             Call PlotWriter2.WritePlot(estimateParms, estimatePoints, FitParameters.FPT.NumPlots, FitParameters.WmfName, ScoreItems(estimatePlotItem).ParagraphValues(0), OwnerPanel)
         End If 'Estimates Scatterplot Subfunction
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
         If AxisIndex <> 0 Then '2D Scatterplot of IV with confidence limits
 
             Dim confidencePlotItem As Integer
@@ -377,7 +377,7 @@ Partial Friend NotInheritable Class ModelFitter2
             confidenceParms.OutMsg = StringTable.GetString(926014)
             Call PlotWriter2.WritePlot(confidenceParms, confidencePoints, FitParameters.FPT.NumPlots, FitParameters.WmfName, ScoreItems(confidencePlotItem).ParagraphValues(0), OwnerPanel)
         End If '2D CL Scatterplot of IV
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
 
         '-------------------------------------------------------------------------------------------------
         'Setup for X" Matrix Display
@@ -409,7 +409,7 @@ Partial Friend NotInheritable Class ModelFitter2
             End If
             FitParameters.FPT.YVar = ReportIndex 'Restore variable
         End If 'Save residuals for scatterplots and Print X" Matrix
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
 
         '-------------------------------------------------------------
         'Label and Plot Landing Estimates
@@ -435,7 +435,7 @@ Partial Friend NotInheritable Class ModelFitter2
             End If
         End If 'Plot Residual in a Scatterplot
 
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
         ' NumPlots was reset to 0 at the start, so the plot section is skipped when no plot call
         ' added a graph.
         If FitParameters.FPT.NumPlots > 0 Then
@@ -443,7 +443,7 @@ Partial Friend NotInheritable Class ModelFitter2
             ReportWriter.FirstSectionTitle = 1
             Call ReportPrinter.ResolveSettings(FitParameters.FPT.NumPlots, Messages(17), 17, 18, 8, FitParameters.WmfName, SectionCount, Messages, RulerTypes, Sections, ReportWriter) 'Plots
         End If
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
         Call ReportPrinter.ReserveSectionSlots(ColumnCountA, SectionCount, Sections, Messages) 'Close_Macro()
         Call OwnerPanel.WriteProcSettingsReport(1, ReportWriter) 'Finish
 

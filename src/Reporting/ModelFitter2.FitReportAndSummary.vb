@@ -80,7 +80,7 @@ Partial Friend NotInheritable Class ModelFitter2
 			Exit Sub
 		End If
 
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
         ReportSettings.PageLayout.OutputWidth = 20
 		ReportWriter.TitleRuler = RulerTypes(1)
 		ReportPrinter.WriteTitleBlock(ReportWriter)

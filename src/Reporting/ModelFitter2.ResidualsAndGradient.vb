@@ -264,7 +264,7 @@ NotInheritable Partial Friend Class ModelFitter2
 		ErrorSumCount = 1
 		For ObservationIndex = 1 To FitParameters.FPT.NumObs
 			' Every 50 rows the UI gets a chance to process events during long runs.
-			If ObservationIndex Mod 50 = 0 Then ProgressReporter.DoEvents2()
+			If ObservationIndex Mod 50 = 0 Then ProgressReporter.DoEvents()
 			ComputeResidual()
 			If PreviousY <> -1.7E+308 Then
 				FitParameters.FPT.NumNmObs = FitParameters.FPT.NumNmObs + 1

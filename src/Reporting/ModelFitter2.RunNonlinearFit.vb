@@ -25,7 +25,7 @@ Partial Friend NotInheritable Class ModelFitter2
 			' Each new iteration rescales Lambda by LambdaIncrease/LambdaDecrease. Each failed
 			' step below multiplies it by LambdaDecrease.
 			Lambda = (LambdaIncrease * Lambda) / LambdaDecrease
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			' Holds the error at the accepted parameters, which is the baseline for the
 			' improvement test.
 			FitParameters.FPT.SumSquares = FitParameters.FPT.SSError
@@ -43,7 +43,7 @@ Partial Friend NotInheritable Class ModelFitter2
 			ErrorSumCount = 0
 			For ObservationIndex = 1 To FitParameters.FPT.NumObs
 				If ObservationIndex Mod 100 = 0 Then
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 				End If
 				ComputeResidual()
 			Next
@@ -51,7 +51,7 @@ Partial Friend NotInheritable Class ModelFitter2
 			For ObservationIndex = 1 To FitParameters.FPT.NumObs
 				'Display rows read in (every 50).......
 				If ObservationIndex Mod 50 = 0 Then
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 				End If
 				CurrentY = YValues(ObservationIndex)
 				CurrentX = XValues(ObservationIndex)
@@ -109,7 +109,7 @@ Partial Friend NotInheritable Class ModelFitter2
 			Dim TextBox2 As RichTextBox = PanelFrame.RichTextBox_Notes
 			NoteWriter.AppendText(TextBox2, ReportSettings.MessageTexts(589) & StringTable.GetString(50054) & IterationCount)
 			PanelFrame.RichTextBox_Notes = TextBox2
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 
 			' Keeps the undamped matrix so each retry at a new Lambda rebuilds from it rather than
 			' from an already damped copy.
@@ -139,7 +139,7 @@ Partial Friend NotInheritable Class ModelFitter2
 			Next
 
 			Do
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				For ParamIndex = 1 To FitParameters.FPT.NumParms
 					' The diagonal of row p sits at p(p+1)/2, e.g. cell 6 for p = 3. Only the
 					' diagonal is damped by Lambda and Penalty; off-diagonal cells are copied back

@@ -15,7 +15,7 @@ Partial Friend NotInheritable Class ModelFitter2
         ReDim PredictedTerms(TermMatrixSize)
         For ObsIndex = 1 To FitParameters.FPT.NumObs
             ' Lets the UI stay responsive every 100 observations during long passes.
-            If ObsIndex Mod 100 = 0 Then ProgressReporter.DoEvents2()
+            If ObsIndex Mod 100 = 0 Then ProgressReporter.DoEvents()
             CurrentXRaw = XData(ObsIndex)
             CurrentXValue = YObserved(ObsIndex)
             ' -1.7E+308 is the missing-value marker; a row missing either value is skipped
@@ -74,7 +74,7 @@ Partial Friend NotInheritable Class ModelFitter2
         '
         'Perform backsolve to find solution
         '
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         TermMatrixSize = ModelTermCount + 1
         ReDim FitParameters.FPT.Beta(TermMatrixSize)
@@ -126,7 +126,7 @@ Partial Friend NotInheritable Class ModelFitter2
         '
         ' Perform backward phase
         '
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         For CurrentTerm = ModelTermCount To 1 Step -1
             PivotIndex = CurveFitRoutines.PackedIndex(CurrentTerm, CurrentTerm)
             FitParameters.FPT.Beta(CurrentTerm) = 0
@@ -145,7 +145,7 @@ Partial Friend NotInheritable Class ModelFitter2
             End If
         Next CurrentTerm
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ' Intercept = mean response minus the sum of term means times coefficients. Tiny
         ' coefficients are zeroed first, so they do not reach it.
@@ -157,7 +157,7 @@ Partial Friend NotInheritable Class ModelFitter2
             FitParameters.FPT.Beta(0) = FitParameters.FPT.Beta(0) - PriorSolution(CurrentTerm) * FitParameters.FPT.Beta(CurrentTerm)
         Next CurrentTerm
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         If Math.Abs(FitParameters.FPT.Beta(0)) < FitParameters.FPT.Azero Then FitParameters.FPT.Beta(0) = 0
         ' Releases the work arrays. Beta survives as the result.

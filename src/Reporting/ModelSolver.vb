@@ -232,12 +232,12 @@ Namespace Reporting
 				End If
 			Next
 
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			Me.GetDesignNames()
 
 			If Len(Me._errorText) > 0 Then GoTo Err2 'Error
 
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			Me._limitValue = MathHelper.ReadDouble(Me._cells(66).Values(0))
 			Me._maxModelsInput = MathHelper.ReadDouble(Me._cells(65).Values(0))
 			' A request of 1 to 9999 is taken. Zero, negative or larger values fall back to 10000.
@@ -269,15 +269,15 @@ Namespace Reporting
 
 			Call Me.SetupRulers()
 
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			Call Me.ReadData()
 			If Len(Me._errorText) > 0 Then GoTo Err2 'Error
 
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			Call Me.EnumerateModels()      'Enumerate Powers
 			If Len(Me._errorText) > 0 Then GoTo Err2 'Error
 
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			Me._header.Ptt.Line2a = Me._labels(12)
 			Me._header.Ptt.Line2b = Trim(CStr(Me._modelCount)) 'Number of models
 
@@ -296,7 +296,7 @@ Namespace Reporting
 			Me._headerDone = 0
 			Me._decimals = 2
 
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			Me._header.FirstSectionTitle = 1
 
 			For Me._modelIndex = Me._modelCount To 1 Step -1
@@ -322,7 +322,7 @@ Namespace Reporting
 					ReportPrinter.ApplyFormatting(Me._header, 0, 0)
 					ReportPrinter.AddSectionEntry(144, 13, Me._sectionCount, Me._sections)
 
-					Call ProgressReporter.DoEvents2()
+					Call ProgressReporter.DoEvents()
 
 				End If
 
@@ -384,7 +384,7 @@ Namespace Reporting
 			ReportPrinter.WriteCells(StringTable.GetString(925183), 0, Me._header)
 			ReportPrinter.WriteBlankLine(Me._header)
 
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 
 			ReportPrinter.ReserveSectionSlots(Me._sectionStart, Me._sectionCount, Me._sections, Me._labels)
 
@@ -480,7 +480,7 @@ Err2:
 
 		Private Sub AddDesignModels()
 
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 
 			' Each design takes a model slot whether or not it is fitted, so _modelNo stays in
 			' step with the count from EnumerateModels. A design skipped by the size test keeps
@@ -542,7 +542,7 @@ Err2:
 			Me._validCount = 0
 
 			For Me._obs = 1 To Me._numObs
-				If (Me._obs Mod 20) = 0 Then ProgressReporter.DoEvents2()
+				If (Me._obs Mod 20) = 0 Then ProgressReporter.DoEvents()
 				Me._xMissing = 0 'Missing value code
 				For Me._v = 1 To Me._numVars
 					If Me._varNos(Me._v) > 0 Then
@@ -619,7 +619,7 @@ Err2:
 			ReDim Me._row(Me._coefCount)
 
 			For Me._obs = 1 To Me._numObs
-				If (Me._obs Mod 50) = 0 Then ProgressReporter.DoEvents2()
+				If (Me._obs Mod 50) = 0 Then ProgressReporter.DoEvents()
 
 				Me._xMissing = 0
 				For Me._v = 1 To Me._numVars
@@ -781,7 +781,7 @@ Err2:
 
 			Me._rowCount = 0
 			For Me._obs = 1 To Me._numObs
-				If (Me._obs Mod 100) = 0 Then ProgressReporter.DoEvents2()
+				If (Me._obs Mod 100) = 0 Then ProgressReporter.DoEvents()
 				' Rows are kept only when the filter allows them and no selected variable is
 				' missing. Kept rows are packed from index 1 with no gaps.
 				If FilterEngine.IsRowAllowed(Me._obs) Then
@@ -799,7 +799,7 @@ Err2:
 					End If
 				End If
 			Next
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 
 			'ANALYSIS TO TERMINATE IF A SELECTED VARIABLE IS CONSTANT
 			For Me._i = 1 To Me._numVars

@@ -122,7 +122,7 @@ Namespace Reporting
                 ErrorMessage = ReportSettings.MessageTexts(581)
                 GoTo L3
             End If
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             MaxIterationsAllowed = CInt(MathHelper.ReadDouble(PlotSpecs(67).ParagraphValues(0)))
             ShowReportFlag = CInt(PlotSpecs(93).ParagraphValues(0))
             SpareCounter25 = CInt(PlotSpecs(94).ParagraphValues(0))
@@ -212,7 +212,7 @@ Namespace Reporting
                     ParameterCount = ParameterCount + 1
                 End If
             Next
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' At least one named parameter is required.
             If ParameterCount < 1 Then
                 ErrorMessage = StringTable.GetString(810954)
@@ -238,50 +238,50 @@ Namespace Reporting
             IterationCount = 0
             ReportSection.FirstSectionTitle = 1
             WriteFooter()
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             InitialStep = 0
             ProcessQueueEntries()
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' The fit must succeed before the covariance and the reports that depend on it run.
             ' The later steps keep this order.
             RunLevenbergMarquardtFit()
             If Len(ErrorMessage) > 0 Then
                 GoTo L3
             End If
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ComputeCovarianceMatrix()
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             BuildRowLabels()
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             WriteFitReport()
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             BuildMatrixReport()
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             PrintResults()
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ApplyLeadLag()
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             If SpareCounter20 <> 0 Then
                 FilterValidValues()
             End If
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' PlotKind is set right before each call because the same plotting routine serves
             ' several plot kinds.
             If SpareCounter21 <> 0 Then
                 PlotKind = 2
                 BuildScatterPlot()
             End If
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             If SpareCounter22 <> 0 Then
                 PlotKind = 4
                 BuildScatterPlot()
             End If
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             If SpareCounter23 <> 0 Then
                 PlotKind = 5
                 PlotAllPanels()
             End If
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' The plot settings section is added only when plot rows were produced.
             If PlotRowIndex > 0 Then
                 ReportSection.FirstSectionTitle = 1

@@ -118,7 +118,7 @@ Namespace Reporting
       For ObservationIndex = 1 To DataRowCount
         ' Every 1000 rows, the UI gets a chance to update and the row count is noted.
         If ObservationIndex Mod 1000 = 0 Then
-          ProgressReporter.DoEvents2()
+          ProgressReporter.DoEvents()
           NoteWriter.AppendText(OutputPanel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(ObservationIndex))
         End If
 

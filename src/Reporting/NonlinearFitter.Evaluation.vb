@@ -217,11 +217,11 @@ Partial Friend NotInheritable Class NonlinearFitter
                 ' Every 1000 rows a progress note is appended, and every 500 rows the UI is
                 ' pumped.
                 If (ObservationIndex Mod 1000 = 0) Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(OutputPanel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(ObservationIndex))
                 End If
                 If (ObservationIndex Mod 500 = 0) Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
                 If (SpareCounter16 > 0 Or SpareCounter17 > 0) Then
                     ComputeSolution()
@@ -278,7 +278,7 @@ Partial Friend NotInheritable Class NonlinearFitter
         ModeFlag = 1
         For ObservationIndex = 1 To DataRowCount
             If (ObservationIndex Mod 1000 = 0) Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(OutputPanel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(ObservationIndex))
             End If
             EvaluateObservation()
@@ -291,7 +291,7 @@ Partial Friend NotInheritable Class NonlinearFitter
                 TotalSumSquares = TotalSumSquares + ValueArray(TargetVarNo) * ValueArray(TargetVarNo)
             End If
         Next ObservationIndex
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ModeFlag = 0
         If (ObservationTotal > 0) Then

@@ -31,7 +31,7 @@ Partial Friend NotInheritable Class NonlinearFitter
 
         Do
             LambdaDamping = LambdaNumerator * LambdaDamping / LambdaDenominator
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
             ' The error from the last accepted Calculate becomes the baseline that a trial step
             ' must beat.
             InitialError = FinalError
@@ -47,7 +47,7 @@ Partial Friend NotInheritable Class NonlinearFitter
 
             For ObservationIndex = 1 To DataRowCount
                 If ((ObservationIndex Mod 1000) = 0) Then
-                    Call ProgressReporter.DoEvents2()
+                    Call ProgressReporter.DoEvents()
                     Call NoteWriter.AppendText(OutputPanel.RichTextBox_Notes, StringTable.GetString(570922) & ObservationIndex)
                 End If
                 Call EvaluateObservation()
@@ -59,7 +59,7 @@ Partial Friend NotInheritable Class NonlinearFitter
 
             For ObservationIndex = 1 To DataRowCount
                 If ((ObservationIndex Mod 1000) = 0) Then
-                    Call ProgressReporter.DoEvents2()
+                    Call ProgressReporter.DoEvents()
                     Call NoteWriter.AppendText(OutputPanel.RichTextBox_Notes, StringTable.GetString(570922) & ObservationIndex)
                 End If
                 CurrentResidual = YValues(ObservationIndex)
@@ -101,10 +101,10 @@ Partial Friend NotInheritable Class NonlinearFitter
                 End If
             Next ObservationIndex
 
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
             IterationCount = IterationCount + 1
             Call NoteWriter.AppendText(OutputPanel.RichTextBox_Notes, ReportSettings.MessageTexts(589) & StringTable.GetString(50054) & IterationCount)
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
 
             ' An undamped copy is kept so each damping retry rebuilds the matrix from the same
             ' sums.
@@ -138,7 +138,7 @@ Partial Friend NotInheritable Class NonlinearFitter
             Next ColumnIndex
 
             Do
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
 
                 For ColumnIndex = 1 To ParameterCount
                     ' The diagonal of column c sits at c(c+1)/2. For example, c=2 gives 3.
@@ -158,7 +158,7 @@ Partial Friend NotInheritable Class NonlinearFitter
                 SolverStatus = 0
 
                 Call CurveFitRoutines.FactorMatrix(ParameterCount, SolverStatus, SolverTolerance, ParameterActiveFlags, NormalEquations)
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
 
                 ' A failed factorization falls through to raise lambda and retry.
                 If (SolverStatus <> 0) Then
@@ -170,7 +170,7 @@ Partial Friend NotInheritable Class NonlinearFitter
                     End If
                 Else
                     Call CurveFitRoutines.SolveFactored(ParameterCount, PackedSize, SolverTolerance, ParameterActiveFlags, NormalEquations, StepDirection)
-                    Call ProgressReporter.DoEvents2()
+                    Call ProgressReporter.DoEvents()
 
                     DirectionalDerivative = 0.0#
                     For ColumnIndex = 1 To ParameterCount

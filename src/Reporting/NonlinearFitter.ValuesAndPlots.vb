@@ -76,7 +76,7 @@ Partial Friend NotInheritable Class NonlinearFitter
         Next
         ' No probability plot is drawn when every response is missing.
         If SpareCounter08 > 0 Then
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             PlotTitle = StringTable.GetString(567891) & SpareText09
             PlotRenderer.CreateProbPlot(PlotSpecs(151), PlotSpecs(152), VariableLabelCount, PlotRowIndex, ColumnNames, SpareCounter08, SpareResults, PlotTitle, OutputPanel, 1, 0)
         End If
@@ -87,7 +87,7 @@ Partial Friend NotInheritable Class NonlinearFitter
         ' variable and is not plotted. BuildScatterPlot reads InnerIndex to pick the predictor.
         For InnerIndex = 1 To ValueCount - 1
             BuildScatterPlot()
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         Next
     End Sub
     '
@@ -179,7 +179,7 @@ Partial Friend NotInheritable Class NonlinearFitter
                 End With
             End If
         Next
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         If PlotPointCount > 0 Then
             ' NumRows is cut back to the kept points so that the unfilled slots are not plotted.
             .NumRows = PlotPointCount
@@ -191,10 +191,10 @@ Partial Friend NotInheritable Class NonlinearFitter
     Sub ParseFormula()
         If FormulaText <= StringTable.GetString(50054) Then Exit Sub
         NormalizeFormula()
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         If ErrorMessage <> "" Then Exit Sub
         ConvertToPostfix()
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         If ErrorMessage <> "" Then Exit Sub
         ReDim TokenNames(TokenTotal)
         ReDim PreviousTokens(TokenTotal)

@@ -132,7 +132,7 @@ L_87:
                 Cnt += 1
                 NoteWriter.AppendText(frmOutput.RichTextBox_Notes, StringTable.GetString(1236182) & ccount & StringTable.GetString(1236195) & i & StringTable.GetString(1236208) & Cnt)
 
-                If (Cnt Mod 20 = 0) Then ProgressReporter.DoEvents2()
+                If (Cnt Mod 20 = 0) Then ProgressReporter.DoEvents()
                 RLo = 0.0#
                 If (Xcur > 0.0#) Then
                     ' Capping RHi at 1/Xcur keeps Xcur times any value in [0, RHi] at or below 1.
@@ -238,7 +238,7 @@ L_87:
                 ' Tmp. A step of -50 gives Tmp + 100.
                 XHi = Tmp - 2.0 * Step_Sz
             End If
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             i += 1
         Loop
 
@@ -472,7 +472,7 @@ L_2:
             If (k Mod 100 = 0) Then
                 With frmOutput
                     NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(935494) & k)
-                    If (k Mod 500 = 0) Then ProgressReporter.DoEvents2()
+                    If (k Mod 500 = 0) Then ProgressReporter.DoEvents()
                 End With
             End If
             aaa = Xwork(k)
@@ -593,7 +593,7 @@ L_2:
         For i = 1 To PSR.NumNodes
             If (i Mod 5 = 0) Then
                 NoteWriter.AppendText(frmOutput.RichTextBox_Notes, Msg & StringTable.GetString(1184653) & i)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
             PSR.P(i) = PSR.yLo + ((i - 1) * Steperr)
             HypothesisCalculator.ComputeScoreSum(PSR.P(i), P2, PSR.Y(i), Yx(1))
@@ -616,7 +616,7 @@ L_2:
                     x0 = PSR.P(i)
                     x1 = PSR.P(i + 1)
                     NoteWriter.AppendText(frmOutput.RichTextBox_Notes, Msg & StringTable.GetString(1184666) & i)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
 
                     ' estimate max on [ x0, x1 ]
                     BrentOptimizeDelta(P2, x0, x1, y0, y1, Yx(1))
@@ -637,7 +637,7 @@ L_2:
                     x0 = PSR.P(i - 1)
                     x1 = PSR.P(i)
                     NoteWriter.AppendText(frmOutput.RichTextBox_Notes, Msg & StringTable.GetString(1184666) & i)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
 
                     ' estimate max on [ x0, x1 ]
                     BrentOptimizeDelta(P2, x0, x1, y0, y1, Yx(1))
@@ -659,7 +659,7 @@ L_2:
                     x0 = PSR.P(i - 1)
                     x1 = PSR.P(i + 1)
                     NoteWriter.AppendText(frmOutput.RichTextBox_Notes, Msg & StringTable.GetString(1184666) & i)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
 
                     ' estimate max on [ x0, x1 ]
                     BrentOptimizeDelta(P2, x0, x1, y0, y1, Yx(1))

@@ -321,7 +321,7 @@ Partial Module OddsRatioCalculator
 
                     ' Processes UI messages every 20 bins to keep the form responsive during long
                     ' sweeps.
-                    If (ix Mod 20 = 0) Then ProgressReporter.DoEvents2()
+                    If (ix Mod 20 = 0) Then ProgressReporter.DoEvents()
                     cu = MathHelper.ComputeLength(0.0#, -cft)
                     cl = MathHelper.GetOneT(1.0#, 1.0# - cft)
                     Select Case iband
@@ -391,7 +391,7 @@ Partial Module OddsRatioCalculator
                     Next iland
                     ci = step2 - 2.0# * tstep
                 End If
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             Next i
             If (iband = 0) Then
                 ' Once the lower limit is stored, the range is reset so the upper band starts from

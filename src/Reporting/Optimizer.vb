@@ -27,7 +27,7 @@ Module Optimizer
         ' the first iteration overwrites it.
         history(0) = parameters.BestFitness
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ' Pick random points and test them
         For pointIndex = 2 To parameters.PointCount
             Dim newPoint As Double
@@ -53,7 +53,7 @@ Module Optimizer
         ' Next successive points
         For iteration = 1 To parameters.MaxIterations
             parameters.Iteration = iteration
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             improvedCount = 0
             For pointIndex = 1 To parameters.PointCount
                 Dim candidate As Double

@@ -41,7 +41,7 @@ Module Outputs
         Dim flipped(n) As Double
         Dim atLeast As Integer = 0
         For sample As Integer = 1 To control.MCSamples
-            If sample Mod 200 = 0 Then ProgressReporter.DoEvents2()
+            If sample Mod 200 = 0 Then ProgressReporter.DoEvents()
             For k As Integer = 1 To n
                 flipped(k) = If(RandomSource.NextRandom() < 0.5, -deviations(k), deviations(k))
             Next k

@@ -256,7 +256,7 @@ Module ParameterOptimizer
             ReDim Preserve labels(sweep)
             values(sweep) = current
             labels(sweep) = moved
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         Loop
         settings.FactorCount = sweep
         settings.SelectedIndex = sweep
@@ -300,7 +300,7 @@ Module ParameterOptimizer
                     ReDim Preserve values(stage)
                     values(stage) = Shown(kind, bestValue)
                     temperature *= settings.Convergence
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 Loop
             Next
         End If

@@ -126,7 +126,7 @@ Module PlotRenderer
             ' print box is read through a late-bound property and written back so that the change
             ' reaches vp.
             If (CurRow Mod 1000 = 0) Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 Dim PrintBox As RichTextBox = CType(CallByName(vp, StringTable.GetString(43708), CallType.Get), RichTextBox)
                 NoteWriter.AppendText(PrintBox, StringTable.GetString(570922) & CurRow)
                 CallByName(vp, StringTable.GetString(43708), CallType.Set, PrintBox)
@@ -137,7 +137,7 @@ Module PlotRenderer
             XYData(CurRow).Y = XArray(CurRow)
             XYData(CurRow).Group = 1
         Next CurRow
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ProbPlotBuilder.CmdProbPlotInit(SSPL, XYData, NumMetaFiles, MetaFileNames, SPL.EditInteractive(0), SPL.ProbPlotType, vp)
     End Sub
@@ -352,7 +352,7 @@ Module PlotRenderer
         End If
         ScatterArray(1).PD.YMin = YMinVal
         ScatterArray(1).PD.YMax = YMaxVal
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         AxisDrawer.OpenPlot(DeviceNum, ScatterArray(1), sSymbols, ScaleFont, SymbolCount, FontName)
         AxisDrawer.SetSubs(ScatterArray(1), ss)
         AxisDrawer.DrawAxes(DeviceNum, ScatterArray(1))
@@ -369,7 +369,7 @@ Module PlotRenderer
         ReportSettings.LineCount = 0
         ReDim LinePtr(1)
         PlotMath.DrawConnectLines(ScatterArray(1).ConnLine, LinePtr, ScatterArray(1).PD.NumGroups, ScatterArray(1), sSymbols)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ReportSettings.LineCount = 0
         For i = 1 To NumMerges
             LowPt = CDbl(Points(i))
@@ -437,7 +437,7 @@ Module PlotRenderer
             LinePtr(1).Y1 = YLow
             PlotMath.DrawConnectLines(ScatterArray(1).ConnLine, LinePtr, 1, ScatterArray(1), sSymbols)
         End If
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         For i = ClusFrmPtr.XStart To ClusFrmPtr.XStop
             ' RowOrder turns a display position into a row id, and ClusObVarInd then picks that
             ' row's label.

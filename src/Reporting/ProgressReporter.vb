@@ -20,12 +20,12 @@ Module ProgressReporter
     ''' <summary>
     ''' Lets queued window messages run (repaints, a click on Stop) during a long calculation.
     ''' </summary>
-    Public Sub DoEvents2()
+    Public Sub DoEvents()
         Application.DoEvents()
     End Sub
 
     ''' <summary>
-    ''' Called every few rows of a long read; pumps the messages as DoEvents2 does.
+    ''' Called every few rows of a long read; pumps the messages as DoEvents does.
     ''' </summary>
     Public Sub Reset()
         Application.DoEvents()

@@ -190,7 +190,7 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
         HT.Both = HT.Lower
         HZ.Upper = HZ.Lower
         HZ.Both = HZ.Lower
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         H1GreaterLimit.Lower = NormalDistribution.NormalCdf(HT.Lower)
         H1GreaterLimit.Upper = 1 - H1GreaterLimit.Lower

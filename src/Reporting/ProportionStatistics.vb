@@ -14,7 +14,7 @@ Namespace Reporting
         ''' </summary>
         Public Sub SolveQuadraticTerms(ByRef terms As BootSettings.QuadraticTerms)
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             'Nothing to compute when the ratio equals one.
             If terms.TrialRatio = 1.0 Then Exit Sub

@@ -104,7 +104,7 @@ Partial Friend NotInheritable Class RegressionEngine
 		Group = GridRuleSet(57).Values(0)
 		Height = GridRuleSet(58).Values(0)
 
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 		Level = SpecParser.ReadFirstValue(0, GridRuleSet(83).Values(0))
 		Group2 = SpecParser.ReadFirstValue(0, GridRuleSet(84).Values(0))
@@ -127,7 +127,7 @@ Partial Friend NotInheritable Class RegressionEngine
 		End If
 
 		'**** Get Parameters
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 		' The dataset length is limited
 		Seed = 75
@@ -175,7 +175,7 @@ Partial Friend NotInheritable Class RegressionEngine
 		If Len(ErrorMessage) > 0 Then GoTo Label_109
 
 		'**** Calculate the statistics
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 		' These arrays depend on NumParms and NumObs, so they must be sized after
 		' CountObservations.
@@ -191,14 +191,14 @@ Partial Friend NotInheritable Class RegressionEngine
 		PrepareObservations()
 		If Len(ErrorMessage) > 0 Then GoTo Label_109
 
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		SolveLeastSquares()
 		If Len(ErrorMessage) > 0 Then GoTo Label_109
 		'**** COMPUTE ADDITIONAL STATISTICS
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 		BuildParameterLabels()
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		' Shifts the solution up one slot so parameters run from index 1. The loop runs downward
 		' so no value is overwritten before it is copied. The sign flag is read at the old index,
 		' LoopIndex - 1.
@@ -235,24 +235,24 @@ Partial Friend NotInheritable Class RegressionEngine
 
 		If Len(ErrorMessage) > 0 Then GoTo Label_109
 
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 		CurveFitRoutines.ComputeStatisticsFromMatrix(PlotParms, SymMatrix, Jacobian, Mean, DeltaVector, ParmStatus, InformationMatrix, Direction)
 
 		BuildPlotLabels()
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 		WriteReport()
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 		BuildMatrixPage()
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 		WriteObservationReport()
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 		WriteObservations()
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 		'**** Plot first variable
 		If Page Then
@@ -277,7 +277,7 @@ Partial Friend NotInheritable Class RegressionEngine
 			End If
 		End If
 
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		If Width Then
 			If PlotParms.NumObs > 0 Then
 				Dim titleX As String = StringTable.GetString(567891) & PlotParms.LabTranY
@@ -299,7 +299,7 @@ Partial Friend NotInheritable Class RegressionEngine
 		End If
 
 		'plot grand mean raw data
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		If Column Then
 			firstColumn = 71 : secondColumn = 72
 			PlotParms.DataType = 1
@@ -329,7 +329,7 @@ Partial Friend NotInheritable Class RegressionEngine
 			Next Tick
 		End If
 
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		If Row Then
 			firstColumn = 101 : secondColumn = 102
 			PlotParms.DataType = 2
@@ -354,13 +354,13 @@ Partial Friend NotInheritable Class RegressionEngine
 		End If
 
 		'**** PUT THE GRAPHS TOGETHER
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		If PlotParms.NumPlots > 0 Then
 			Report.FirstSectionTitle = 1
 			ReportPrinter.ResolveSettings(PlotParms.NumPlots, Messages(17), 17, 18, 8, Headers, SectionCount, Messages, Rulers, Sections, Report)
 		End If
 
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 		ReportPrinter.ReserveSectionSlots(Alt2, SectionCount, Sections, Messages)
 		NotesPanel.WriteProcSettingsReport(1, Report)

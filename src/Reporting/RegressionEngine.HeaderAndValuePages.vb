@@ -17,7 +17,7 @@ Partial Friend NotInheritable Class RegressionEngine
 
             ReportSettings.PageLayout.OutputWidth = 20
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             Report.TitleRuler = Rulers(1)
 
@@ -67,7 +67,7 @@ Partial Friend NotInheritable Class RegressionEngine
             ' values.
             ReDim ComputedValues(4)
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             For ParmIndex = 1 To PlotParms.NumParms
                 If ParmIndex <= 4 Then

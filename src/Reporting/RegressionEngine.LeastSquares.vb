@@ -41,7 +41,7 @@ Partial Friend NotInheritable Class RegressionEngine
 		For ObsIndex = 1 To PlotParms.NumObs
 			' The UI is yielded to every 50 observations during long passes.
 			If ObsIndex Mod 50 = 0 Then
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 			End If
 			If ActiveFlags(1) > 0 Then Values(1) = OpenX(ObsIndex)
 			If ActiveFlags(2) > 0 Then Values(2) = Cov2(ObsIndex)
@@ -93,7 +93,7 @@ Partial Friend NotInheritable Class RegressionEngine
 			End If
 		Next
 		SavedValidCount = ValidCount
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		ReDim Solution(PlotParms.NumParms)
 		ReDim Gradient(PackedSize)
 		ReDim Scratch(PlotParms.NumParms)
@@ -106,7 +106,7 @@ Partial Friend NotInheritable Class RegressionEngine
 				Exit Sub
 			End If
 		Next
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		For LoopIndex = 0 To ReducedRank
 			Gradient(LoopIndex) = InformationMatrix(LoopIndex)
 		Next
@@ -135,7 +135,7 @@ Partial Friend NotInheritable Class RegressionEngine
 				Next
 			Next
 		Next
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		For LoopIndex = LastParm To 1 Step -1
 			PivotIndex = CurveFitRoutines.PackedIndex(LoopIndex, LoopIndex)
 			Solution(LoopIndex) = 0.0#
@@ -151,7 +151,7 @@ Partial Friend NotInheritable Class RegressionEngine
 				End If
 			End If
 		Next
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		' The intercept is the response mean minus the sum of each term mean times its
 		' coefficient.
 		Solution(0) = Mean(PlotParms.NumParms)

@@ -30,7 +30,7 @@ Partial Friend NotInheritable Class RegressionEngine
 		'* Calculate the Table width
 		ReportSettings.PageLayout.OutputWidth = 4 + PlotParms.NumParms
 		
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		
 		MatrixPrinter.ResetPrintType(MatrixPrint)
 		MatrixPrint.Page = Report.Ptt

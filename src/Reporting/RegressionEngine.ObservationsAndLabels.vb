@@ -42,7 +42,7 @@ Partial Friend NotInheritable Class RegressionEngine
         AcceptedCount = 0
         For ObsIndex = 1 To PlotParms.NumObs
             ' Yields to the UI every 50 rows so long scans keep the window responsive.
-            If (ObsIndex Mod 50 = 0) Then ProgressReporter.DoEvents2()
+            If (ObsIndex Mod 50 = 0) Then ProgressReporter.DoEvents()
             'CHECK FOR MISSING VALUE
             If FilterEngine.IsRowAllowed(ObsIndex) Then
                 Call CellWriter.ReadRecord(ObsIndex, ObsCount, ValueTypes, RawCells, ValidationCode)
@@ -98,7 +98,7 @@ Partial Friend NotInheritable Class RegressionEngine
             End If
         Next ObsIndex
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ' The response is checked too. Chr(84 + k) names the slot, U to X for predictors and Y for
         ' the response. If no row was accepted, the sentinels still differ, so only the count

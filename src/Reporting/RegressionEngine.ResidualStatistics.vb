@@ -79,7 +79,7 @@ Partial Friend NotInheritable Class RegressionEngine
             For ObsIndex = 1 To PlotParms.NumObs
                 ComputeObservation()
                 ' Yield to the UI periodically so long fits stay responsive.
-                If ObsIndex Mod 100 = 0 Then ProgressReporter.DoEvents2()
+                If ObsIndex Mod 100 = 0 Then ProgressReporter.DoEvents()
 
                 If Group2 > 0 Then
                     CellWriter.AddWeighted(Offset2, ObsOrder(ObsIndex), Group2)
@@ -98,7 +98,7 @@ Partial Friend NotInheritable Class RegressionEngine
                     End If
                 End If
             Next ObsIndex
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         End If
 
     End Sub
@@ -194,7 +194,7 @@ Partial Friend NotInheritable Class RegressionEngine
             ComputeResiduals()
 
             If ObsIndex Mod 50 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
             'Calculate some statistics for the new scale.
             If XValues(ObsIndex) <> -1.7E+308 Then

@@ -42,7 +42,7 @@ NLIN99:
             ' Each accepted iteration scales the damping by DampNumerator/DampDivisor, and each
             ' rejected attempt multiplies it by DampDivisor.
             Damping = DampNumerator * Damping / DampDivisor
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' This holds the error sum of squares at the current accepted parameters, for
             ' comparison after the trial step.
             PlotParms.SumSquares = PlotParms.SSError
@@ -53,10 +53,10 @@ NLIN99:
             ReDim InformationMatrix(PlotParms.NM)
             SweepCount = 0
             For ObsIndex = 1 To PlotParms.NumObs
-                If ObsIndex Mod 100 = 0 Then ProgressReporter.DoEvents2()
+                If ObsIndex Mod 100 = 0 Then ProgressReporter.DoEvents()
                 ComputeResiduals()
             Next ObsIndex
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             '
             '************************************
             '          Set parm. increments.
@@ -64,7 +64,7 @@ NLIN99:
             '
             Lambda = Delta * Math.Sqrt(Sigma2)
             For ObsIndex = 1 To PlotParms.NumObs
-                If ObsIndex Mod 50 = 0 Then ProgressReporter.DoEvents2()
+                If ObsIndex Mod 50 = 0 Then ProgressReporter.DoEvents()
                 ' The unperturbed values are saved and put back after the perturbed
                 ' ComputeResiduals calls, before they enter the gradient sums.
                 XValue = XValues(ObsIndex)
@@ -138,9 +138,9 @@ NLIN99:
                     End If
                 End If
             Next ParmIndex
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 NLIN40:
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             For ParmIndex = 1 To PlotParms.NumParms
                 ' i*(i+1)/2 is the packed index of diagonal element i, and the off-diagonals of
                 ' row i sit just below it. Example: i=3 gives 6, with the rest of the row at 4 and
@@ -166,7 +166,7 @@ NLIN40:
             '************************************
             '
             CurveFitRoutines.ObInvert(PlotParms.NumParms, PlotParms.CantCompute, Tolerance, ParmStatus, InformationMatrix)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             '
             If PlotParms.CantCompute <> 0 Then 'Can't invert
                 ' A singular matrix is not fatal here. Control falls through to the damping
@@ -180,7 +180,7 @@ NLIN40:
                 '************************************
                 '
                 CurveFitRoutines.ObMPY(PlotParms.NumParms, PlotParms.NM, Tolerance, ParmStatus, InformationMatrix, Direction)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 SumDirection = 0
                 For ParmIndex = 1 To PlotParms.NumParms
                     If ParmStatus(ParmIndex) <> 1 Then Direction(ParmIndex) = 0
@@ -254,7 +254,7 @@ NLIN40:
                             End If 'Small change
                         End If 'Not masked
                     Next ParmIndex
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     If MatchCount = PlotParms.NumParms - PlotParms.NumParmsNotMasked Then
                         If VerboseFlag = 1 Then ReportPrinter.WriteCells(Messages(22), 0, Report)
                         If VerboseFlag = 1 Then ReportPrinter.WriteBlankLine(Report)

@@ -80,7 +80,7 @@ Partial Module RegressionMethods
                 ' computed.
                 If LR.BT.Trouble > 0 Then Exit Sub
                 ' A progress note and message pump every 100 replicates keep the form responsive.
-                If .j Mod 100 = 0 Then NoteWriter.AppendText(PF.RichTextBox_Notes, StringTable.GetString(935494) & LR.BT.j) : ProgressReporter.DoEvents2()
+                If .j Mod 100 = 0 Then NoteWriter.AppendText(PF.RichTextBox_Notes, StringTable.GetString(935494) & LR.BT.j) : ProgressReporter.DoEvents()
             Next .j
         End With
         With LR.BT.LRB

@@ -268,7 +268,7 @@ Partial Module RegressionMethods
 
             For I = 1 To N
                 If (I Mod 1000 = 0) Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(frm.RichTextBox_Notes, StringTable.GetString(570922) & CStr(I))
                 End If
                 If (X(I) <> -1.7E+308) Then
@@ -289,7 +289,7 @@ Partial Module RegressionMethods
                 ' The weighted loop yields to the UI every 100 rows but writes a note only every
                 ' 1000 rows.
                 If (I Mod 100 = 0) Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
                 If (I Mod 1000 = 0) Then
                     NoteWriter.AppendText(frm.RichTextBox_Notes, StringTable.GetString(570922) & CStr(I))
@@ -306,7 +306,7 @@ Partial Module RegressionMethods
 
         End If
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         If (Col > ReportSettings.Epsilon) Then
             For J = 2 To M
                 ' Only orders above 4 with a near-zero sum are forced to exactly 0.

@@ -296,7 +296,7 @@ Partial Friend Module RegressionMethods
          Dim DY, LastY As Double
          Dim YStart, YEnd As Int32
          Call ArraySorter.SortIndices(0, N, YOrder, SortedY)
-         Call ProgressReporter.DoEvents2()
+         Call ProgressReporter.DoEvents()
          ' The sentinel makes the first value start a new group. With XStart 1 and XEnd -1, the
          ' first flush loop does nothing.
          LastX = -1.7E+308

@@ -15,7 +15,7 @@ Partial Module RegressionMethods
 
                 ' This is set before WriteTitleBlock, which receives header.
                 header.TitleRuler = rulers(6)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 ReportPrinter.WriteTitleBlock(header)
                 ReportPrinter.ApplyTabStops(rulers(1), header)

@@ -926,7 +926,7 @@ Partial Module RegressionMethods
         icount = 0
         ArraySorter.SortIndices(icount, N, RY, NCases)
         '
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         '
         M1 = 0.0
         M2 = 0.0

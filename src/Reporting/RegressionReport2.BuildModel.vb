@@ -268,7 +268,7 @@ Partial Friend NotInheritable Class RegressionReport2
                     ' below, which read A.Resid and NumNoMissResid.
                     Call ComputeResiduals()
                     If Len(.FormError) > 0 Then GoTo L2
-                    Call ProgressReporter.DoEvents2()
+                    Call ProgressReporter.DoEvents()
                     If _optionItems(232).Value(0) <> 0 Then
                         Dim Txt = StringTable.GetString(897462) & _
                         .Mdl.VLab(.YPos)
@@ -278,7 +278,7 @@ Partial Friend NotInheritable Class RegressionReport2
                         CInt(_optionItems(2).Value(0)), _optionItems(21).ItemCount, _
                         _sectionCount, _headerTexts, .NumNoMissResid, .A.Resid, Txt, NNstr, _
                         _panelForm)
-                        Call ProgressReporter.DoEvents2()
+                        Call ProgressReporter.DoEvents()
                     End If
                     If _optionItems(231).Value(0) <> 0 Then
                         Dim ResidStr = StringTable.GetString(567891) & _
@@ -312,14 +312,14 @@ Partial Friend NotInheritable Class RegressionReport2
                             87, 88, 210)
                         Next _betaIndex
                     End If
-                    Call ProgressReporter.DoEvents2()
+                    Call ProgressReporter.DoEvents()
                     Call BuildReportHeader()
                     ' Page breaks go only between dependent variables, never after the last one.
                     If _lineIndex < .NumYVars Then
                         ReportSettings.PageLayout.PageBreakFlag = -1
                         Call ReportPrinter.InsertPageBreakIfNeeded(_printTarget)
                         ReportSettings.PageLayout.CurrentPage = 0
-                        Call ProgressReporter.DoEvents2()
+                        Call ProgressReporter.DoEvents()
                     End If
                 End If
             Next _lineIndex

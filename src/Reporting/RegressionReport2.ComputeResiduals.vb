@@ -41,7 +41,7 @@ Partial Friend NotInheritable Class RegressionReport2
             RowPredictor.ComputePrediction(_rowUsedValue, _currentRow, _analysis)
             ' Every 200 rows it yields to the UI and posts progress.
             If _rowIndex Mod 200 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(570922) + CStr(Math.Abs(_rowUsedValue)))
             End If '_rowIndex Mod 200 = 0
             If _currentRow.Actual <> -1.7E+308 And _currentRow.Interval.Residual <> -1.7E+308 Then
@@ -123,7 +123,7 @@ Partial Friend NotInheritable Class RegressionReport2
                 Next _currentIndex
             End If 'S.SV(18).Active
         End If 'S.NumSVC > 0
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         If _analysis.AAPErrorN > 0 Then
             ' The mean ratio as a percent, for example a sum of 2.5 over 50 rows gives 5.0.

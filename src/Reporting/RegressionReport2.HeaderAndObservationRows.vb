@@ -88,7 +88,7 @@ Namespace Reporting
             For _rowIndex = 1 To _analysis.Nobs
                 ' Yields to the message loop every 100 rows.
                 If _rowIndex Mod 100 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
                 _rowUsedValue = _analysis.A.RowUsed(_rowIndex)
                 RowPredictor.ComputePrediction(_rowUsedValue, _currentRow, _analysis)

@@ -115,7 +115,7 @@ Namespace Reporting
             ' first row of a new plot has no previous value.
             For R = 1 To SpFrmData.NumRows
                 ' Lets the user escape every 1000 rows without paying the cost on every row.
-                If R Mod 1000 = 0 Then Call ProgressReporter.DoEvents2() 'Allow Escape
+                If R Mod 1000 = 0 Then Call ProgressReporter.DoEvents() 'Allow Escape
                 ' RowUsed maps the loop position to a data row, and values of zero or less mark
                 ' rows left out of the fit. The point label is Z, while the row-number plot uses
                 ' R.
@@ -197,7 +197,7 @@ Namespace Reporting
                 End If
             Next
 
-            Call ProgressReporter.DoEvents2() 'Allow Escape
+            Call ProgressReporter.DoEvents() 'Allow Escape
 
             If NumArray > 0 Then
                 ' Shrinks the row count to the filled entries so the plot writer ignores unused

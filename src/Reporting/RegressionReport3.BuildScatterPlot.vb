@@ -56,7 +56,7 @@ Partial Friend NotInheritable Class RegressionReport3
         Next _rowIndex
 
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ' With _order of zero or less, no plot is written.
         If _order > 0 Then PlotWriter2.WritePlot(Temp, Plot, _detailRows, _predictorNames, _outputSections(plotOption).ParagraphValues(0), _panel)
 

@@ -23,7 +23,7 @@ Partial NotInheritable Class RegressionReport3
       Call ReportPrinter.AddSectionEntry(10, 2, _columnCount, _sectionTypes)
 
       _textFormat.TitleRuler = _rulers(6)
-      ProgressReporter.DoEvents2()
+      ProgressReporter.DoEvents()
       Call ReportPrinter.WriteTitleBlock(_textFormat)
       Call ReportPrinter.ApplyTabStops(_rulers(1), _textFormat)
       _textFormat.Underline = -1
@@ -105,7 +105,7 @@ Partial NotInheritable Class RegressionReport3
             _lineCount = 0
 
             _textFormat.TitleRuler = _rulers(6)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             Call ReportPrinter.WriteTitleBlock(_textFormat)
             Call ReportPrinter.ApplyTabStops(_rulers(1), _textFormat)
             _textFormat.Underline = -1
@@ -145,7 +145,7 @@ Partial NotInheritable Class RegressionReport3
       Call ReportPrinter.AddSectionEntry(10, 2, _columnCount, _sectionTypes)
 
       _textFormat.TitleRuler = _rulers(6)
-      ProgressReporter.DoEvents2()
+      ProgressReporter.DoEvents()
       Call ReportPrinter.WriteTitleBlock(_textFormat)
       Call ReportPrinter.ApplyTabStops(_rulers(1), _textFormat)
       _textFormat.Underline = -1
@@ -206,7 +206,7 @@ Partial NotInheritable Class RegressionReport3
             _lineCount = 0
 
             _textFormat.TitleRuler = _rulers(6)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             Call ReportPrinter.WriteTitleBlock(_textFormat)
             Call ReportPrinter.ApplyTabStops(_rulers(1), _textFormat)
             _textFormat.Underline = -1

@@ -20,14 +20,14 @@ Friend NotInheritable Partial Class RegressionReport3
             Next _colIndex
         Next _rowCursor
         '
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
         Call MatrixUtils.CholeskyDecompose(_decompL, _varCount, _errorCode)
         If _errorCode > 0 Then
             MsgBox(_messages(23))
             Exit Sub
         End If
         Call MatrixUtils.CholeskyDecompose(_decompR, _varCount, _errorCode)
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
         If _errorCode > 0 Then
             MsgBox(_messages(23))
             Exit Sub
@@ -45,7 +45,7 @@ Friend NotInheritable Partial Class RegressionReport3
             End If
         Next _rowCursor
         '
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
         ' Worked example: R diagonals 2 and 3, L diagonals 1 and 2, give 6/2 = 3, so 9.
         _scaleFactor *= _scaleFactor
 

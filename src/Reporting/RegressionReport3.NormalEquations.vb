@@ -80,7 +80,7 @@ Partial Friend NotInheritable Class RegressionReport3
                 Next _loopK
             Next _colIndex
         Next _rowCursor
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         For _rowCursor = 1 To _varCount
             For _colIndex = 1 To _predictorCount
                 For _loopK = 1 To _predictorCount
@@ -88,7 +88,7 @@ Partial Friend NotInheritable Class RegressionReport3
                 Next _loopK
             Next _colIndex
         Next _rowCursor
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         For _rowCursor = 1 To _termCount
             For _colIndex = 1 To _termCount
                 For _loopK = 1 To _predictorCount
@@ -103,7 +103,7 @@ Partial Friend NotInheritable Class RegressionReport3
                 Next _loopK
             Next _colIndex
         Next _rowCursor
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         For _rowCursor = 1 To _termCount
             For _colIndex = 1 To _varCount
                 For _loopK = 1 To _predictorCount
@@ -118,7 +118,7 @@ Partial Friend NotInheritable Class RegressionReport3
                 _xtx(_rowCursor, _colIndex) = _xtx(_rowCursor, _colIndex) - _productF(_rowCursor, _colIndex)
             Next _colIndex
         Next _rowCursor
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         For _rowCursor = 1 To _varCount
             For _colIndex = 1 To _varCount
                 _productE(_rowCursor, _colIndex) = _yty(_rowCursor, _colIndex) - _productE(_rowCursor, _colIndex)

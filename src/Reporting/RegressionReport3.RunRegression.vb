@@ -35,7 +35,7 @@ Namespace Reporting
             For _sampleIndex = _firstSample To _lastSample
                 ' Every 100th row yields to the UI and writes the row number to the notes pane.
                 If _sampleIndex Mod 100 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(_sampleIndex))
                 End If
                 If FilterEngine.IsRowAllowed(_sampleIndex) Then
@@ -69,12 +69,12 @@ Namespace Reporting
                 For _rowCursor = 1 To _predictorCount
                     _sumOfZ(_rowCursor) = _sumOfZ(_rowCursor) / _validCount
                 Next
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 'Centered cross products
                 For _sampleIndex = _firstSample To _lastSample
                     If _sampleIndex Mod 100 = 0 Then
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(_sampleIndex))
                     End If
                     ' The same filter and status test as the first pass, so the rows that set the
@@ -126,7 +126,7 @@ Namespace Reporting
                         End If
                     End If
                 Next
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 'Standard deviations
                 For _rowCursor = 1 To _predictorCount

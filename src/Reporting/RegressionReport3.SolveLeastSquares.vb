@@ -21,7 +21,7 @@ Partial Friend NotInheritable Class RegressionReport3
                 _decompR(_colIndex, _rowCursor) = _scatterMatrix(_colIndex, _rowCursor)
             Next
         Next
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         'Cholesky decomposition of both matrices
         MatrixUtils.CholeskyDecompose(_decompL, _sizeN, _errorCode)
         ' A positive error code means the decomposition failed. The method warns and stops, and no
@@ -35,7 +35,7 @@ Partial Friend NotInheritable Class RegressionReport3
             MsgBox(_messages(24))
             Exit Sub
         End If
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         _determinant = 1
         For _rowCursor = 1 To _sizeN
@@ -64,12 +64,12 @@ Partial Friend NotInheritable Class RegressionReport3
                 _bestIndex = _rowCursor
             End If
         Next
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         If _bestIndex <> 1 Then
             ' The best variable is moved to position 1, and _pivotOrder is kept in step with the
             ' move.
             MatrixUtils.SwapPivotRows(_xtx, _scatterMatrix, _sizeN, 1, _bestIndex, _pivotOrder)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         End If
         _decompL(1, 1) = Math.Sqrt(_xtx(1, 1))
         _decompR(1, 1) = Math.Sqrt(_scatterMatrix(1, 1))
@@ -140,7 +140,7 @@ StartSearch:
                 Do
                     'Update the decompositions
                     For _rowCursor = _pivotStart To _pivotEnd
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         _innerCol = _rowCursor - 1
                         _innerSumA = 0
                         _innerSumB = 0
@@ -183,7 +183,7 @@ StartSearch:
                             _bestIndex = _innerRow
                         End If
                     Next
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     If _refineFlag <> 1 Then
                         If _bestIndex <> _loopK Then GoTo SwapBest
                         GoTo NextPass
@@ -191,7 +191,7 @@ StartSearch:
                     If _bestIndex = _loopK Then GoTo EvaluateSubset
 SwapBest:
                     NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(1336846) & _iterationPass)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     MatrixUtils.SwapPivotRows(_xtx, _scatterMatrix, _sizeN, _loopK, _bestIndex, _pivotOrder)
 EvaluateSubset:
                     _iterationPass = 1
@@ -272,7 +272,7 @@ StoreSubset:
                 _orderMatrix(_loopK, _rowCursor) = CInt(_rowBuffer(_pivotOrder(_rowCursor)))
             Next
         Next
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
     End Sub
 End Class
 End Namespace

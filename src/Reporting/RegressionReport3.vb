@@ -205,7 +205,7 @@ Partial Friend NotInheritable Class RegressionReport3
 		ReDim _columnHeaders(_variableCount)
 		ReDim _fieldNames(_variableCount)
 		ReDim _variableNames(_sampleCount)
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		ReDim _valueCells(_variableCount)
 		For _rowCursor = 1 To _variableCount
 			_columnHeaders(_rowCursor) = Trim(CellWriter.ComputeLimit(0, 0, 0, _permutation(_rowCursor)))
@@ -250,7 +250,7 @@ Partial Friend NotInheritable Class RegressionReport3
 		ReportPrinter.ResetDocument(_textFormat)
 		InitializeRulers()
 		RunRegression()
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 		' If _stateFlag is still 0 after RunRegression, message 26 is shown and nothing is
 		' written.
@@ -263,17 +263,17 @@ Partial Friend NotInheritable Class RegressionReport3
 		' _scaleFactor is set to 1.
 		If _predictorCount > 0 Then
 			ComputeProjectionMatrices()
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			Factorize()
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 		Else
 			_scaleFactor = 1
 		End If
 
 		ComputeNormalEquations()
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		SolveLeastSquares()
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 		' _detailRows is cleared here and tested after the tables. The settings section is written
 		' only when the count is positive.
@@ -281,12 +281,12 @@ Partial Friend NotInheritable Class RegressionReport3
 		If _leftIndexes(1) = 1 Then
 			BuildScatterPlot(14, 15, 5)
 		End If
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 		InitializeHeading()
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		WriteResidualReport()
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 		If _maxIterations <> 0 Then
 			WriteCoefficientTableSimple()
@@ -300,7 +300,7 @@ Partial Friend NotInheritable Class RegressionReport3
 			_textFormat.FirstSectionTitle = 1
 			ReportPrinter.ResolveSettings(_detailRows, _messages(30), 30, 31, 9, _predictorNames, _columnCount, _messages, _rulers, _sectionTypes, _textFormat)
 		End If
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 		ReportPrinter.ReserveSectionSlots(0, _columnCount, _sectionTypes, _messages)
 		_panel.WriteProcSettingsReport(1, _textFormat)

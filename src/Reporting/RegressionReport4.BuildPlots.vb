@@ -188,7 +188,7 @@ Partial Friend Class RegressionReport4
 			RegressionMethods.FitLinearRegression(_regression)
 			ComputeRegression()
 			'
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			
 			System.Windows.Forms.Application.DoEvents()
 			
@@ -386,7 +386,7 @@ Partial Friend Class RegressionReport4
 				ReportPrinter.InsertPageBreakIfNeeded(_document)
 				ReportSettings.PageLayout.CurrentPage = 0
 			End If
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			'////////////////////////////////////////////////////////
 		Next
 		'

@@ -240,7 +240,7 @@ Partial Friend NotInheritable Class RegressionReport4
             Sampler.ComputeWilkProb(CInt(_regression.N), Residuals, _regression.SWilk, _regression.SWilkProb, ColumnIndex)
             Sampler.AndersonDarling(CInt(_regression.N), Residuals, 2, _regression.AD, _regression.ADProb, ColumnIndex)
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         End If
 
         ' PressR2 is 1 - Press/AX(4). It is marked missing when Press is 0 or AX(4) is too small

@@ -137,7 +137,7 @@ Partial Friend NotInheritable Class RegressionReport4
     Private Sub WriteHeader()
 
         _document.TitleRuler = _rulers(6)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ReportPrinter.WriteTitleBlock(_document)
         ReportPrinter.ApplyTabStops(_rulers(1), _document)
         ReportPrinter.ApplyFormatting(_document, 1, 1)

@@ -35,7 +35,7 @@ Partial Friend NotInheritable Class RegressionReport4
         If OutputLevel = 0 Then
             _document.TitleRuler = _rulers(6)
 
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
             Call ReportPrinter.WriteTitleBlock(_document)
             Call ReportPrinter.ApplyTabStops(_rulers(1), _document)
 

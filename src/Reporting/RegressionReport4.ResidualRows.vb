@@ -98,7 +98,7 @@ Namespace Reporting
                 ' Every 100 rows the loop yields to the message loop so the form stays responsive
                 ' on large data sets.
                 If SampleCount Mod 100 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
 
                 'compute the values of the current row

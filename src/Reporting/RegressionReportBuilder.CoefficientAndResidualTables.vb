@@ -16,7 +16,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
         For RowCursor = 0 To MaxIndex
             If LineCounter = 0 Then
                 ReportHeader.TitleRuler = RulerList(7)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 ReportPrinter.WriteTitleBlock(ReportHeader)
                 ReportPrinter.ApplyTabStops(RulerList(1), ReportHeader)
                 ReportPrinter.ApplyFormatting(ReportHeader, 1, 1)
@@ -87,7 +87,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
             If LineCounter = 0 Then
                 ReportHeader.TitleRuler = RulerList(7)
                 ReportPrinter.WriteTitleBlock(ReportHeader)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 ReportPrinter.ApplyTabStops(RulerList(1), ReportHeader)
                 ReportPrinter.ApplyFormatting(ReportHeader, 1, 1)
                 ReportPrinter.WriteTitle2(Messages(3) & ReportTitle, 0, ReportHeader)

@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
 		MatrixPrinter.NumRows = CountPlots + 1
         MatrixPrinter.NumColumns = MaxIndex
         MatrixPrinter.MaxRows = ReportSettings.PageLayout.PageLimit
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		MatrixPrinter.MaxColumns = 6
 		MatrixPrinter.LabelRuler = RulerList(2)
 		MatrixPrinter.DataRuler = RulerList(2)
@@ -93,7 +93,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
 		MatrixPrinter.NumRows = CountPlots + 1
         MatrixPrinter.NumColumns = 5
         MatrixPrinter.MaxRows = ReportSettings.PageLayout.PageLimit
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		MatrixPrinter.MaxColumns = 6
 		MatrixPrinter.LabelRuler = RulerList(2)
 		MatrixPrinter.DataRuler = RulerList(2)

@@ -35,7 +35,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
 
         For RowCounter = 1 To RowsLimit
             If RowCounter Mod 100 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(MainPanel.RichTextBox_Notes, StringTable.GetString(570922) & RowCounter)
             End If
 
@@ -106,7 +106,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
             End If
         Next RowCounter
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ValidGroupCount = ColumnNumber
         ' Status -1 means usable data was found. With no valid row or no positive total weight,
@@ -135,7 +135,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
         FiniteCount = 0
 
         For CurrentRow = 1 To SelectedCount
-            If CurrentRow Mod 30 = 0 Then ProgressReporter.DoEvents2()
+            If CurrentRow Mod 30 = 0 Then ProgressReporter.DoEvents()
             If CurrentRow Mod 1000 = 0 Then NoteWriter.AppendText(MainPanel.RichTextBox_Notes, StringTable.GetString(570922) & CurrentRow)
             ReportRow = RowIndexList(CurrentRow)
 
@@ -181,7 +181,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
             End If
         Next CurrentRow
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
     End Sub
 
@@ -199,13 +199,13 @@ Partial Friend NotInheritable Class RegressionReportBuilder
 
         For CurrentRow = 1 To SelectedCount
             If CurrentRow Mod 1000 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
 
             ' LineCounter 0 starts a page, so the title and column headings repeat on each page.
             If LineCounter = 0 Then
                 ReportHeader.TitleRuler = RulerList(9)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 ReportPrinter.WriteTitleBlock(ReportHeader)
                 ReportPrinter.ApplyTabStops(RulerList(9), ReportHeader)
                 ReportPrinter.ApplyFormatting(ReportHeader, 1, 1)

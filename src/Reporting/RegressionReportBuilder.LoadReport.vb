@@ -242,7 +242,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
             GoTo L2
         End If
         RowsLimit = CaseLimit
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ReportPrinter.ResetDocument(ReportHeader)
         WriteRulerSetup()
         ' Slot VariableCount is overwritten for each response, so names and headers below always
@@ -251,7 +251,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
             Factors(VariableCount) = FactorsA(OutputDecimals)
             ValueList(VariableCount) = FactorsA(OutputDecimals).Var
             GroupNames(VariableCount) = ColumnWriter.FormatFactor(Factors(VariableCount), PanelIndex, 0)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             NoteWriter.AppendText(MainPanel.RichTextBox_Notes, Messages(143))
             PrepareRegressionData()
             ' A message from data preparation ends the whole report, including any responses not
@@ -259,13 +259,13 @@ Partial Friend NotInheritable Class RegressionReportBuilder
             If Len(ErrorMessage) > 0 Then
                 GoTo L2
             End If
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ComputeCorrelationMatrix()
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ValidateVariables()
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ComputeRegression()
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             NoteWriter.AppendText(MainPanel.RichTextBox_Notes, Messages(140))
             ' Both counters restart for each response. The closing ResolveSettings calls run only
             ' when they are above zero.
@@ -275,7 +275,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
             ' produces no tables, and the loop moves on to the next one.
             If Status = -1 And FailureFlag = 0 Then
                 AppendProcessingNotes()
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(MainPanel.RichTextBox_Notes, Messages(140))
                 If RowPosition <> 0 Then
                     BuildScatterPlot()
@@ -288,7 +288,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
                     histAxis = StringTable.GetString(567891) & GroupNames(TargetIndex)
                     ArraySorter.Sort(FiniteCount, ResidualCopy)
                     PlotRenderer.CreateHistogram("", Sections(254).Values(0), CInt(Sections(255).Values(0)), Sections(254).Mode, FormatDecimals, ColumnFormats, FiniteCount, ResidualCopy, histTitle, histAxis, MainPanel)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
                 If OverlayLevel <> 0 Then
                     probTitle = StringTable.GetString(567891) & GroupNames(TargetIndex)
@@ -302,11 +302,11 @@ Partial Friend NotInheritable Class RegressionReportBuilder
                 End If
                 If LineSpacing <> 0 Then
                     For RowCursor = 1 To MaxIndex
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         BuildScatterPlotGroup(RowCursor, 5, 24, 25, 210)
                     Next
                 End If
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 ReportHeader.Ptt.Title = Messages(1)
                 ReportHeader.Ptt.Line1a = Messages(21)
                 ReportHeader.Ptt.Line1b = GroupNames(VariableCount)
@@ -375,7 +375,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
                     ReportPrinter.InsertPageBreakIfNeeded(ReportHeader)
                     ReportSettings.PageLayout.CurrentPage = 0
                 End If
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
         Next
         ' Section slots and the settings report are written once, after all responses.

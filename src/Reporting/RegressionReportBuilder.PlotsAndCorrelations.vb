@@ -86,7 +86,7 @@ Namespace Reporting
                 Next RowCursor
             Next CurrentRow
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             If PlotRowCount > 0 Then
                 ' NumRows is set to the points actually written before the plot is drawn.
@@ -171,7 +171,7 @@ Namespace Reporting
                 Next RowCursor
             Next CurrentRow
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             If PlotRowCount > 0 Then
                 SpInParms.NumRows = PlotRowCount
@@ -194,7 +194,7 @@ Namespace Reporting
                 Global.Reporting.MatrixPrinter.MapToBlockIndex(PlotIndex, PlotIndex, LabelCount, HeaderRow)
                 ' Yields to the UI every 50 variables so long runs stay responsive.
                 If PlotIndex Mod 50 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
 
                 HalfWidth = CorrelationMatrix(LabelCount, HeaderRow)
@@ -242,7 +242,7 @@ Namespace Reporting
                 Next TempIndex
             Next PlotIndex
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ReDim Weights(MaxIndex)
             ReDim DesignMatrix(MaxIndex, MaxIndex)
@@ -258,7 +258,7 @@ Namespace Reporting
                 End If
             Next RowCursor
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
         End Sub
 
@@ -318,7 +318,7 @@ Namespace Reporting
                 End If
             Next RowCursor
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             For RowCursor = 1 To TargetIndex
                 Global.Reporting.MatrixPrinter.MapToBlockIndex(RowCursor, RowCursor, RowIndex, ColumnIndex)
@@ -331,11 +331,11 @@ Namespace Reporting
                 End If
             Next RowCursor
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             Global.Reporting.MatrixPrinter.MapToBlockIndexChecked(TargetIndex, TargetIndex, ColumnStartPosition, SubtotalRows)
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             Global.Reporting.MatrixPrinter.MapToBlockIndex(TargetIndex, TargetIndex, ResultRowCount, FinalRowCount)
 

@@ -103,7 +103,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
 		MatrixPrinter.NumRows = 1 + CountPlots
 		MatrixPrinter.NumColumns = MaxIndex
 		MatrixPrinter.MaxRows = ReportSettings.PageLayout.PageLimit
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		MatrixPrinter.MaxColumns = 6
 		MatrixPrinter.LabelRuler = RulerList(2)
 		MatrixPrinter.DataRuler = RulerList(2)

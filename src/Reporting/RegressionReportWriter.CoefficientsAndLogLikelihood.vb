@@ -25,7 +25,7 @@ Namespace Reporting
                 If RowsOnPage = 0 Then
                     Document.TitleRuler = _rulers(1)
                     ReportPrinter.WriteTitleBlock(Document)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     ReportPrinter.ApplyTabStops(_rulers(1), Document)
 
                     ReportPrinter.ApplyFormatting(Document, 1, 1)
@@ -139,7 +139,7 @@ Namespace Reporting
             ReportPrinter.AddSectionEntry(3, 3, SectionIndex, Sections)
             Document.TitleRuler = _rulers(1)
             ReportPrinter.WriteTitleBlock(Document)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ReportPrinter.ApplyTabStops(_rulers(1), Document)
             ReportPrinter.ApplyFormatting(Document, 1, 1)
             Document.FirstSectionTitle = 1

@@ -40,7 +40,7 @@ Namespace Reporting
          For i = 1 To _numRecords
             ' Progress is reported and messages are pumped every 20 rows.
             If i Mod 20 = 0 Then
-               ProgressReporter.DoEvents2()
+               ProgressReporter.DoEvents()
                NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(920181) & i)
             End If
             If FilterEngine.IsRowAllowed(i) Then
@@ -167,7 +167,7 @@ Namespace Reporting
                End If
             End If
          Next i
-         Call ProgressReporter.DoEvents2()
+         Call ProgressReporter.DoEvents()
          ' This check also rules out division by zero below. SumT is positive whenever SumWeights
          ' is, because every included T is positive.
          If D.NumRows.Total <= 0 Or D.SumWeights <= 0 Then D.FormError = StringTable.GetString(949624) : Exit Sub

@@ -173,7 +173,7 @@ Partial Friend NotInheritable Class RegressionReportWriter
                 Document.TitleRuler = _rulers(1)
                 Call ReportPrinter.WriteTitleBlock(Document)
 
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
                 Call ReportPrinter.ApplyTabStops(_rulers(1), Document)
 
                 Call ReportPrinter.ApplyFormatting(Document, 1, 1)

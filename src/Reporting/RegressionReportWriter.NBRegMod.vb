@@ -91,7 +91,7 @@ Partial Friend NotInheritable Class RegressionReportWriter
                 model.Beta(col) = model.BetaNew(col)
             Next
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             rowCount = 0
             ReDim model.Grad(model.NumActiveXs)

@@ -320,7 +320,7 @@ Partial Friend NotInheritable Class RegressionReportWriter
                 GoTo FormError1
             End If
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ReportPrinter.ResetDocument(Document)
             ' Term fits are only needed when no subset type is chosen and one of the two reports
             ' written under the same condition further down is requested.
@@ -331,7 +331,7 @@ Partial Friend NotInheritable Class RegressionReportWriter
             End If
             LoadRulerTables()
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(852774))
             SummarizeData(Command, Sd)
             If Len(.FormError) > 0 Then
@@ -446,7 +446,7 @@ Partial Friend NotInheritable Class RegressionReportWriter
                     ' With an intercept, the first active X is skipped.
                     If .Model.Intercept <> 0 And J = 1 Then
                     Else
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         BuildPlot(Command, Sd, J, 6, 178, 179, 14)
                     End If
                 Next J
@@ -473,7 +473,7 @@ Partial Friend NotInheritable Class RegressionReportWriter
 
                     If .Model.Intercept <> 0 And J = 1 Then
                     Else
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         Call BuildPlot(Command, Sd, J, 5, 255, 256, 14)
                     End If
                 Next J

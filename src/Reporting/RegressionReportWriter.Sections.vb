@@ -96,7 +96,7 @@ Partial Friend NotInheritable Class RegressionReportWriter
         ReportSettings.PageLayout.OutputWidth = 4 + d.NumRows.Total
         RowsOnPage = 0
         For row As Integer = 1 To d.NumRows.Total
-            If (row Mod 10) = 0 Then ProgressReporter.DoEvents2()
+            If (row Mod 10) = 0 Then ProgressReporter.DoEvents()
             If RowsOnPage = 0 Then
                 OpenSection(9, _labels(9), _rulers(9))
                 ReportPrinter.ApplyFormatting(Document, 1, 1)

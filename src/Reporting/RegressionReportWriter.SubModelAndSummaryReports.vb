@@ -54,7 +54,7 @@ Partial Friend NotInheritable Class RegressionReportWriter
 
 		Dim J As Integer
 		For J = 1 To A.NumRows.Total
-			If (J Mod 10) = 0 Then ProgressReporter.DoEvents2()
+			If (J Mod 10) = 0 Then ProgressReporter.DoEvents()
 			Dim Y As Double
 			Dim Tn As Double
 			Dim L As Integer
@@ -62,7 +62,7 @@ Partial Friend NotInheritable Class RegressionReportWriter
 			' before this row.
 			If RowsOnPage = 0 Then
 				Document.TitleRuler = _rulers(9)
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				ReportPrinter.WriteTitleBlock(Document)
 				ReportPrinter.ApplyTabStops(_rulers(9), Document)
 				ReportPrinter.ApplyFormatting(Document, 1, 1)
@@ -152,10 +152,10 @@ Partial Friend NotInheritable Class RegressionReportWriter
 
 		For I = 1 To A.NumRows.Total
 
-			If (I Mod 10) = 0 Then ProgressReporter.DoEvents2()
+			If (I Mod 10) = 0 Then ProgressReporter.DoEvents()
 			If RowsOnPage = 0 Then
 				Document.TitleRuler = _rulers(9)
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				ReportPrinter.WriteTitleBlock(Document)
 				ReportPrinter.ApplyTabStops(_rulers(9), Document)
 				ReportPrinter.ApplyFormatting(Document, 1, 1)

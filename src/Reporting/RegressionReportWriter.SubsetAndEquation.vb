@@ -17,7 +17,7 @@ Partial Friend NotInheritable Class RegressionReportWriter
 				'        Write the output section heading
 				Document.TitleRuler = _rulers(1)
 				ReportPrinter.WriteTitleBlock(Document)
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				ReportPrinter.ApplyTabStops(_rulers(1), Document)
 				ReportPrinter.ApplyFormatting(Document, 1, 1)
 				Call ReportPrinter.WriteTitle2(StringTable.GetString(867281), 0, Document)

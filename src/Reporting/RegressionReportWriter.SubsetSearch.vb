@@ -14,7 +14,7 @@ Partial Friend NotInheritable Class RegressionReportWriter
 				'If bkw selection and estimate negative binomial parameter, do a backwards fit so that when you compute significant tests you are testing against the reduced models (including just terms in effect in that step).
 				'Compute a prelim likelihood result for each term dropped from model, with NB parameter set at final estimate.
 				For Term = 1 + d.Model.Intercept To d.Model.NumTerms
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					' Each drop-one fit starts from a fresh clone of e, so earlier fits do not
 					' alter the next one.
 					_primaryModel = CType(e.Clone, FENBEFEN.NBSubModelType)

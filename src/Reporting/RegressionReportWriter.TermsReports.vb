@@ -32,7 +32,7 @@ Partial Friend NotInheritable Class RegressionReportWriter
             If RowsOnPage = 0 Then
                 Document.TitleRuler = _rulers(1)
                 ReportPrinter.WriteTitleBlock(Document)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 ReportPrinter.ApplyTabStops(_rulers(1), Document)
                 ReportPrinter.ApplyFormatting(Document, 1, 1)
                 ReportPrinter.WriteTitle2(StringTable.GetString(1072424), 0, Document)

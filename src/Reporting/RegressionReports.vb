@@ -586,7 +586,7 @@ Module RegressionReports
                         End With
                     Next u
                     ' Lets the interface process events once after all rows are written.
-                    Call ProgressReporter.DoEvents2()
+                    Call ProgressReporter.DoEvents()
                 End If
             Case 9
                 ReportSettings.PageLayout.OutputWidth = 15

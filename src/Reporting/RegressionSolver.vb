@@ -299,7 +299,7 @@ Module RegressionSolver
         Dim total As Double = TotalSS(mr)
         Dim cols(mr.NAX) As Integer
         For t As Integer = 1 + mr.Mdl.Intercept To mr.Mdl.NumTerms
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             Dim m As Integer = 0
             For k As Integer = 1 To mr.NAX
                 If mr.Mdl.df(mr.i(k) + mr.Mdl.Intercept).Term <> t Then
@@ -389,7 +389,7 @@ Module RegressionSolver
             mr.PS(1).NumXs = 1
         End If
         For size As Integer = mr.Mdl.Intercept + 1 To mr.SSMaxVars
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             Dim bestTerm As Integer = 0
             For t As Integer = 1 + mr.Mdl.Intercept To numTerms
                 If mr.Mdl.Terms(t).NumDF = 0 OrElse LogLinearModelHelpers.IsTermReadyToAdd(t, mr.Hierarchical, mr.Mdl, status) <> 1 Then Continue For

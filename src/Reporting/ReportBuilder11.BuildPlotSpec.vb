@@ -140,7 +140,7 @@ Partial Friend NotInheritable Class ReportBuilder11
         For I = 1 To Pr.NumRows
             ' Yields to the UI every 1000 rows so long fits do not freeze the form.
             If I Mod 1000 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
             ' RowUsed gives 0 or less for rows left out of the fit, and those rows produce no
             ' point.
@@ -234,7 +234,7 @@ Partial Friend NotInheritable Class ReportBuilder11
                 End Select
             End If
         Next I
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         If Q > 0 Then
             ' NumRows was only an upper bound for sizing the array. It is reset to the count
             ' actually filled so the writer ignores the unused tail.

@@ -61,7 +61,7 @@ Partial Friend NotInheritable Class ReportBuilder11
             ' Every 100th observation (100, 200, ...) yields to pending events and appends a
             ' progress note giving the current position and Nobs.
             If _columnIndex2 Mod 100 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 With _panel
                     notes = .RichTextBox_Notes
                     NoteWriter.AppendText(notes, StringTable.GetString(906080) & _columnIndex2 & StringTable.GetString(325985) & _regressionResult.Nobs)

@@ -16,7 +16,7 @@ Partial Friend NotInheritable Class ReportBuilder11
 			If _lineCount = 0 Then
 				_header.TitleRuler = _rulers(1)
 				ReportPrinter.WriteTitleBlock(_header)
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				ReportPrinter.ApplyTabStops(_rulers(1), _header)
 
 				ReportPrinter.ApplyFormatting(_header, 1, 1)

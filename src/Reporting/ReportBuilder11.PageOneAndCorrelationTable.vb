@@ -109,7 +109,7 @@ Partial Friend NotInheritable Class ReportBuilder11
     _matrixPrint.NumRows = _regressionResult.Nobs
     _matrixPrint.NumColumns = _regressionResult.NAX1 - _regressionResult.Mdl.NoInt
     _matrixPrint.MaxRows = ReportSettings.PageLayout.PageLimit
-    ProgressReporter.DoEvents2()
+    ProgressReporter.DoEvents()
     _matrixPrint.MaxColumns = 5
     ReportPrinter.SetRulerSixTabStops(ruler, 7, 0.5, 1.75, 3.0#, 4.25, 5.5, 6.75, 7.0#, 0, 1, 1, 1, 1, 1, 1)
     _matrixPrint.LabelRuler = ruler

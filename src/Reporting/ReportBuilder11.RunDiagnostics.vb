@@ -89,7 +89,7 @@ Namespace Reporting
                 RegressionEngine2.ComputePrediction(_columnOffset, _currentRecord, _regressionResult)
 
                 If _columnIndex2 Mod 200 = 0 Then
-                    Call ProgressReporter.DoEvents2()
+                    Call ProgressReporter.DoEvents()
                     NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & Abs(_columnOffset))
                 End If
 
@@ -262,7 +262,7 @@ Namespace Reporting
                 End If
             End If
 
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
 
             ' This turns the mean ratio into a percent. For example, ratios summing to 0.5 over 10
             ' rows give 5.
@@ -294,7 +294,7 @@ Namespace Reporting
 
                 'Anderson-Darling test for nonnormality
                 Call Sampler.AndersonDarling((_regressionResult.NumNoMissResid), _regressionResult.A.Resid, 2, _regressionResult.AD, _regressionResult.ADProb, _bottomMargin)
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
 
             End If
 

@@ -31,7 +31,7 @@ Namespace Reporting
                 ' Every 20 rows the UI gets a chance to run and a progress note is added. Other
                 ' form events can therefore run in the middle of this loop.
                 If (_obsIndex Mod 20) = 0 Then
-                    Call ProgressReporter.DoEvents2()
+                    Call ProgressReporter.DoEvents()
                     Call NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(920181) & _obsIndex)
                 End If
 

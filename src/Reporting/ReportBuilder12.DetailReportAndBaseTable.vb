@@ -25,7 +25,7 @@ Namespace Reporting
                 If _linesOnPage = 0 Then
                     _report.TitleRuler = _rulers(1)
                     Call ReportPrinter.WriteTitleBlock(_report)
-                    Call ProgressReporter.DoEvents2()
+                    Call ProgressReporter.DoEvents()
                     Call ReportPrinter.ApplyTabStops(_rulers(1), _report)
                     Call ReportPrinter.ApplyFormatting(_report, 1, 1)
                     Call ReportPrinter.WriteTitle2(StringTable.GetString(867185), 0, _report)

@@ -41,7 +41,7 @@ Namespace Reporting
                     ' fit.
                     For _columnTotal = 1 + _dataSet.ReportData.Intercept To _dataSet.ReportData.NumTerms
                         ' This keeps the form responsive during the repeated refits.
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         _secondarySubModel = CType(_subModel.Clone(), ModelTypes.MLSubModelType)
                         ' The array is sized NumXs + 1 so that 1-based column indices fit.
                         _secondarySubModel.IXD = New Integer(_dataSet.ReportData.NumXs) {}

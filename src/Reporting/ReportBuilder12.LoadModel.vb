@@ -390,7 +390,7 @@ Namespace Reporting
                     ' Active index 1 is skipped when the model has an intercept.
                     If Not (_dataSet.ReportData.Intercept = 1 And _dataSet.CurrentX = 1) Then
                         ' Lets the form process pending events between plots.
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         FillPlotData(_dataSet.CurrentX, 3, 104, 105, 9)
                     End If
                 Next
@@ -402,7 +402,7 @@ Namespace Reporting
                 For _colorIndex = 1 To _subModel.NumActiveXs
                     _dataSet.CurrentX = _subModel.ActiveIndex(_colorIndex)
                     If Not (_dataSet.ReportData.Intercept = 1 And _dataSet.CurrentX = 1) Then
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         FillPlotData(_dataSet.CurrentX, 0, 108, 109, 9)
                     End If
                 Next
@@ -414,7 +414,7 @@ Namespace Reporting
                 For _colorIndex = 1 To _subModel.NumActiveXs
                     _dataSet.CurrentX = _subModel.ActiveIndex(_colorIndex)
                     If Not (_dataSet.ReportData.Intercept = 1 And _dataSet.CurrentX = 1) Then
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         FillPlotData(_dataSet.CurrentX, 1, 108, 109, 9)
                     End If
                 Next
@@ -426,7 +426,7 @@ Namespace Reporting
                 For _colorIndex = 1 To _subModel.NumActiveXs
                     _dataSet.CurrentX = _subModel.ActiveIndex(_colorIndex)
                     If Not (_dataSet.ReportData.Intercept = 1 And _dataSet.CurrentX = 1) Then
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         FillPlotData(_dataSet.CurrentX, 2, 108, 109, 9)
                     End If
                 Next

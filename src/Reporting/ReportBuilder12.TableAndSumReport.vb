@@ -156,7 +156,7 @@ Partial Friend NotInheritable Class ReportBuilder12
                 _report.TitleRuler = _rulers(1)
                 ReportPrinter.WriteTitleBlock(_report)
 
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 ReportPrinter.ApplyTabStops(_rulers(1), _report)
                 ReportPrinter.ApplyFormatting(_report, 1, 1)

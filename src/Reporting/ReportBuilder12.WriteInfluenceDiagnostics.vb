@@ -75,7 +75,7 @@ Namespace Reporting
             _report.FirstSectionTitle = 1
             For _obsIndex = 1 To _dataSet.Summary.Total
                 ' Yields to the UI every 50 observations, so 1000 observations give 20 calls.
-                If _obsIndex Mod 50 = 0 Then ProgressReporter.DoEvents2()
+                If _obsIndex Mod 50 = 0 Then ProgressReporter.DoEvents()
                 ' The frequency doubles as the index into _observations. A zero frequency skips
                 ' the observation entirely.
                 _columnWidth = _dataSet.frequencies(_obsIndex)

@@ -49,7 +49,7 @@ Partial Friend NotInheritable Class ReportBuilder12
         For _obsIndex = 1 To _dataSet.Summary.Total
             ' Yields to the UI every 50 observations so the form stays responsive during long
             ' runs.
-            If _obsIndex Mod 50 = 0 Then ProgressReporter.DoEvents2()
+            If _obsIndex Mod 50 = 0 Then ProgressReporter.DoEvents()
             _columnWidth = _dataSet.frequencies(_obsIndex)
             If _columnWidth <= 0 Then Continue For
             With _observations(_columnWidth)

@@ -27,7 +27,7 @@ Namespace Reporting
                     'Determine which titles and ruler to use
                     _sheet.TitleRuler = _rulers(1)
                     ReportPrinter.WriteTitleBlock(_sheet)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     ReportPrinter.ApplyTabStops(_rulers(1), _sheet)
 
                     ReportPrinter.ApplyFormatting(_sheet, 1, 1)
@@ -110,7 +110,7 @@ Namespace Reporting
                     'Determine which titles and ruler to use
                     _sheet.TitleRuler = _rulers(1)
                     ReportPrinter.WriteTitleBlock(_sheet)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     ReportPrinter.ApplyTabStops(_rulers(1), _sheet)
 
                     ReportPrinter.ApplyFormatting(_sheet, 1, 1)

@@ -15,7 +15,7 @@ Partial Friend NotInheritable Class ReportBuilder13
             If TrialCount <> 0 Then
                 ' Starting past the intercept means the intercept term is never dropped.
                 For _termIndex = 1 + Data.ModelType.Intercept To Data.ModelType.NumTerms
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     SecondaryModel = CType(_subModel.Clone(), FENBEFEN.PRSubModelType)
                     ReDim SecondaryModel.IXD(Data.ModelType.NumXs)
                     DrawCount = 0

@@ -7,7 +7,7 @@ Namespace Reporting
             ReportPrinter.AddSectionEntry(3, 3, _sectionCount, Sections)
             _sheet.TitleRuler = _rulers(1)
             ReportPrinter.WriteTitleBlock(_sheet)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ReportPrinter.ApplyTabStops(_rulers(1), _sheet)
             ReportPrinter.ApplyFormatting(_sheet, 1, 1)
             _sheet.FirstSectionTitle = 1
@@ -50,7 +50,7 @@ Namespace Reporting
             ReportPrinter.AddSectionEntry(5, 5, _sectionCount, Sections)
             _sheet.TitleRuler = _rulers(1)
             ReportPrinter.WriteTitleBlock(_sheet)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ReportPrinter.ApplyTabStops(_rulers(1), _sheet)
             ReportPrinter.ApplyFormatting(_sheet, 1, 1)
             _sheet.FirstSectionTitle = 1

@@ -283,7 +283,7 @@ Partial Friend NotInheritable Class ReportBuilder13
             GoTo ErrTrap
         End If
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ReportPrinter.ResetDocument(_sheet)
         ' This condition matches the gate on cells 197 and 198 below. TrialCount is 1 only when a
         ' term or header report will actually be written.
@@ -294,7 +294,7 @@ Partial Friend NotInheritable Class ReportBuilder13
         End If
 
         InitializeRulers()
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         NoteWriter.AppendText(MainPanel.RichTextBox_Notes, StringTable.GetString(852774))
         ' Each fit reports failure through a non-empty Data.Model. The labels are assigned between
         ' the two fits.
@@ -381,7 +381,7 @@ Partial Friend NotInheritable Class ReportBuilder13
                 ' With an intercept, column 1 is the intercept and gets no plot. ColumnWidth then
                 ' runs from 1, so column 2 gives 1.
                 If Not ((Data.ModelType.Intercept <> 0) And ColumnIndex = 1) Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     ColumnWidth = ColumnIndex - Data.ModelType.Intercept
                     BuildPlotInput(ColumnIndex, 6, 178, 179, 14)
                 End If
@@ -412,7 +412,7 @@ Partial Friend NotInheritable Class ReportBuilder13
             For ColumnIndex = 1 To _subModel.NumActiveXs
                 NoteWriter.AppendText(MainPanel.RichTextBox_Notes, StringTable.GetString(1071622) & ColumnIndex.ToString)
                 If Not ((Data.ModelType.Intercept <> 0) And ColumnIndex = 1) Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     ColumnWidth = ColumnIndex - Data.ModelType.Intercept
                     BuildPlotInput(ColumnIndex, 5, 255, 256, 14)
                 End If

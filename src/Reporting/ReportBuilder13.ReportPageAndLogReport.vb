@@ -12,12 +12,12 @@ Partial Friend NotInheritable Class ReportBuilder13
 
         _sheet.FirstSectionTitle = 1
         For RowIndex = 1 To Data.CountType.Total
-            If RowIndex Mod 10 = 0 Then ProgressReporter.DoEvents2()
+            If RowIndex Mod 10 = 0 Then ProgressReporter.DoEvents()
             ' Headings print before the first row and again after each reset of the line counter,
             ' so every page starts with them.
             If _linesOnPage = 0 Then
                 _sheet.TitleRuler = _rulers(9)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 ReportPrinter.WriteTitleBlock(_sheet)
                 ReportPrinter.ApplyTabStops(_rulers(9), _sheet)
                 ReportPrinter.ApplyFormatting(_sheet, 1, 1)
@@ -85,10 +85,10 @@ Partial Friend NotInheritable Class ReportBuilder13
 
         _sheet.FirstSectionTitle = 1
         For RowIndex = 1 To Data.CountType.Total
-            If RowIndex Mod 10 = 0 Then ProgressReporter.DoEvents2()
+            If RowIndex Mod 10 = 0 Then ProgressReporter.DoEvents()
             If _linesOnPage = 0 Then
                 _sheet.TitleRuler = _rulers(9)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 ReportPrinter.WriteTitleBlock(_sheet)
                 ReportPrinter.ApplyTabStops(_rulers(9), _sheet)
                 ReportPrinter.ApplyFormatting(_sheet, 1, 1)

@@ -40,7 +40,7 @@ Partial Friend NotInheritable Class ReportBuilder13
         For RowIndex = 1 To OutputWidth
             ' Every 20 rows the loop yields to the UI and appends the row number to the notes.
             If (RowIndex Mod 20) = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 With MainPanel
                     NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(920181) & RowIndex)
                 End With
@@ -163,7 +163,7 @@ Partial Friend NotInheritable Class ReportBuilder13
                 End If
             End If
         Next RowIndex
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ' Check for no rows
         If Data.CountType.Total <= 0 Or Data.SumFreq <= 0.0# Then

@@ -119,7 +119,7 @@ Partial Friend NotInheritable Class ReportBuilder13
         For RowIndex = 1 To Data.CountType.Total
             ' Yielding to the UI every 50 rows keeps the window responsive during long runs.
             If RowIndex Mod 50 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If 'Mod 50
             If Data.CountType.Total > 0 Then
                 With GridRecords(RowIndex)

@@ -20,14 +20,14 @@ Namespace Reporting
 				' Pumping events on every tenth row keeps the window responsive during long
 				' tables.
 				If RowIndex Mod 10 = 0 Then
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 				End If
 
 				' A zero line count marks the start of a page, so the title block and the three
 				' heading rows repeat on every page.
 				If _linesOnPage = 0 Then
 					_sheet.TitleRuler = _rulers(9)
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					ReportPrinter.WriteTitleBlock(_sheet)
 					ReportPrinter.ApplyTabStops(_rulers(9), _sheet)
 					ReportPrinter.ApplyFormatting(_sheet, 1, 1)
@@ -97,12 +97,12 @@ Namespace Reporting
 			For RowIndex = 1 To Data.CountType.Total
 
 				If RowIndex Mod 10 = 0 Then
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 				End If
 
 				If _linesOnPage = 0 Then
 					_sheet.TitleRuler = _rulers(9)
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					ReportPrinter.WriteTitleBlock(_sheet)
 					ReportPrinter.ApplyTabStops(_rulers(9), _sheet)
 					ReportPrinter.ApplyFormatting(_sheet, 1, 1)

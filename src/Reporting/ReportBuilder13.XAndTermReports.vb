@@ -11,7 +11,7 @@ Namespace Reporting
                 If _linesOnPage = 0 Then
                     _sheet.TitleRuler = _rulers(1)
                     ReportPrinter.WriteTitleBlock(_sheet)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     ReportPrinter.ApplyTabStops(_rulers(1), _sheet)
                     ReportPrinter.ApplyFormatting(_sheet, 1, 1)
                     ReportPrinter.WriteTitle2(StringTable.GetString(865923), 0, _sheet)

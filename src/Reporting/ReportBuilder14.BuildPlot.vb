@@ -158,7 +158,7 @@ Partial Friend NotInheritable Class ReportBuilder14
 		
 		For rowIndex = 1 To parms.NumRows
 			' Yields to the UI every 1000 rows so long data sets do not freeze the form.
-			If rowIndex Mod 1000 = 0 Then ProgressReporter.DoEvents2()
+			If rowIndex Mod 1000 = 0 Then ProgressReporter.DoEvents()
 			row = _model.A.RowUsed(rowIndex)
 			' Only rows with a positive RowUsed entry are plotted. Skipped rows neither add a
 			' point nor reset _previousX, so lag pairs link across them.
@@ -266,7 +266,7 @@ Partial Friend NotInheritable Class ReportBuilder14
 				End Select
 			End If
 		Next	
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
         ' With no point collected, no plot is written at all.
         If count > 0 Then
             ' NumRows shrinks to the filled count, so the writer ignores the unused tail of

@@ -75,7 +75,7 @@ Namespace Reporting
                 _precision = _model.A.RowUsed(CurrentAlpha)
                 RegressionEngine2.ComputePrediction(_precision, _currentRow, _model)
                 If (CurrentAlpha Mod 200) = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & Math.Abs(_precision))
                 End If
                 ' Shifts the window before slot 0 is overwritten, so slot k holds the residual
@@ -232,7 +232,7 @@ Namespace Reporting
 
                 End If
             End If
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             If _model.AAPErrorN > 0 Then
                 ' Mean absolute percent error. Example: a sum of 1.5 over 30 rows gives 5.
@@ -259,7 +259,7 @@ Namespace Reporting
                 ArraySorter.Sort(_model.NumNoMissResid, _model.A.Resid)
                 Sampler.ComputeWilkProb(_model.NumNoMissResid, _model.A.Resid, _model.SWilk, _model.SWilkProb, _legendPosition)
                 Sampler.AndersonDarling(_model.NumNoMissResid, _model.A.Resid, 2, _model.AndersonDarling, _model.ADProb, _legendPosition)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
             End If
             ' Stays missing unless Press is positive. Example: Press 40 and Sst 100 give 0.6.

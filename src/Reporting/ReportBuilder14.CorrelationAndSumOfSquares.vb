@@ -168,7 +168,7 @@ Partial Friend NotInheritable Class ReportBuilder14
 
             _document.TitleRuler = _rulers(1)
             Call ReportPrinter.WriteTitleBlock(_document)
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
             Call ReportPrinter.ApplyTabStops(_rulers(1), _document)
             Call ReportPrinter.ApplyFormatting(_document, 1, 1)
 

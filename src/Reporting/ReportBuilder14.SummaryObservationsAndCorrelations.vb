@@ -117,7 +117,7 @@ Partial Friend NotInheritable Class ReportBuilder14
 		Table.NumRows = _model.Nobs
 		Table.NumColumns = _model.NAX1 - _model.Mdl.NoInt
 		Table.MaxRows = ReportSettings.PageLayout.PageLimit
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		Table.MaxColumns = 5
 		ReportPrinter.SetRulerSixTabStops(MPRRuler, 7, 0.5, 1.75, 3.0, 4.25, 5.5, 6.75, 7.0, 0, 1, 1, 1, 1, 1, 1)
 		Table.LabelRuler = MPRRuler

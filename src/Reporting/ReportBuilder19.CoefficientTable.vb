@@ -33,7 +33,7 @@ Partial Friend NotInheritable Class ReportBuilder19
 
                 ReportPrinter.WriteTitleBlock(_headerType)
 
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 ReportPrinter.ApplyTabStops(_rulers(1), _
                     _headerType)

@@ -16,7 +16,7 @@ Namespace Reporting
 
             For _rowIndex = 1 To _analysisData.NrowsH0
                 ' Keeps the interface responsive every 10 rows without yielding on each row.
-                If _rowIndex Mod 10 = 0 Then ProgressReporter.DoEvents2()
+                If _rowIndex Mod 10 = 0 Then ProgressReporter.DoEvents()
 
 
                 ' With the flag at 1 rows print in stored order; otherwise each row's Order field
@@ -29,7 +29,7 @@ Namespace Reporting
 
                 If _linesOnPage = 0 Then
                     _headerType.TitleRuler = _rulers(9)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     ReportPrinter.WriteTitleBlock(_headerType)
                     ReportPrinter.ApplyTabStops(_rulers(9), _headerType)
                     ReportPrinter.ApplyFormatting(_headerType, 1, 1)
@@ -95,7 +95,7 @@ Namespace Reporting
 
             For _currentRow = 1 To _analysisData.NrowsH0
                 ' Yields every 50 rows; this loop writes fewer cells per row.
-                If _currentRow Mod 50 = 0 Then ProgressReporter.DoEvents2()
+                If _currentRow Mod 50 = 0 Then ProgressReporter.DoEvents()
 
                 ' ReDim without Preserve clears every cell, so a cell left unset below prints
                 ' blank instead of carrying the previous row's text.

@@ -195,7 +195,7 @@ Partial Friend NotInheritable Class ReportBuilder19
         For _rowIndex2 = 1 To _analysisData.RecordCount
             ' Yields to the UI every 1000 rows so that long data sets do not freeze the form.
             If _rowIndex2 Mod 1000 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
             ' Rows with zero or negative weight add no point, so _rowIndex can end below
             ' NumberOfRows.
@@ -246,7 +246,7 @@ Partial Friend NotInheritable Class ReportBuilder19
             End If
         Next _rowIndex2
         ' One last yield covers the rows after the final multiple of 1000.
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ' When every row has zero weight, nothing is written and no empty plot is produced.
         If _rowIndex > 0 Then
             PlotType.NumRows = _rowIndex

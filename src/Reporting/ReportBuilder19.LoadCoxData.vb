@@ -45,7 +45,7 @@ Partial Friend NotInheritable Class ReportBuilder19
 			' Every 20th row yields to the UI and posts the row number to the notes panel, so long
 			' loops stay responsive without redrawing on every row.
 			If _currentRow Mod 20 = 0 Then
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				NoteWriter.AppendText(_notesPanel.RichTextBox_Notes, StringTable.GetString(920181) & _currentRow)
 			End If
 
@@ -192,7 +192,7 @@ Partial Friend NotInheritable Class ReportBuilder19
 			End If
 		Next _currentRow
 
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 		' Fails when no row was kept, or when every kept row had status -1 or zero weight.
 		If _analysisData.NumUsedRows <= 0 Or _analysisData.SumWeights <= 0.0 Then

@@ -479,7 +479,7 @@ Partial Friend NotInheritable Class ReportBuilder19
            GoTo ShowMessage
         End If
 
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
 
         ReportPrinter.ResetDocument(_headerType)
 
@@ -492,7 +492,7 @@ Partial Friend NotInheritable Class ReportBuilder19
            _exportWidth = 0
 
         InitializeRulers()
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         NoteWriter.AppendText(_notesPanel.RichTextBox_Notes, StringTable.GetString(852774))
 

@@ -22,7 +22,7 @@ Namespace Reporting
                 If _linesOnPage = 0 Then
                     _headerType.TitleRuler = _rulers(1)
                     Call ReportPrinter.WriteTitleBlock(_headerType)
-                    Call ProgressReporter.DoEvents2()
+                    Call ProgressReporter.DoEvents()
                     Call ReportPrinter.ApplyTabStops(_rulers(1), _headerType)
                     Call ReportPrinter.ApplyFormatting(_headerType, 1, 1)
                     Call ReportPrinter.WriteTitle2(StringTable.GetString(867281), 0, _headerType)

@@ -33,7 +33,7 @@ Namespace Reporting
             'Increment Report Title Level
             ReportPrinter.WriteTitleBlock(_headerType)
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ReportPrinter.ApplyTabStops(_rulers(1), _headerType)
             ReportPrinter.ApplyFormatting(_headerType, 1, 1)

@@ -20,7 +20,7 @@ Namespace Reporting
 			For _rowIndex = 1 To _analysisData.RecordCount
 				' Called only on every 10th row (10, 20, 30...), not on every row.
 				If _rowIndex Mod 10 = 0 Then
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 				End If
 				' When IsOrdered is not 1, Order must hold a valid 1-based index into _regData.
 				' Position _rowIndex then prints the row stored at that index.
@@ -101,7 +101,7 @@ Namespace Reporting
 
 			For _rowIndex = 1 To _analysisData.RecordCount
 				If _rowIndex Mod 10 = 0 Then
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 				End If
 				If _analysisData.IsOrdered = 1 Then
 					_currentRow = _rowIndex

@@ -19,7 +19,7 @@ Namespace Reporting
             For _rowIndex = 1 To _analysisData.RecordCount
                 ' Windows Forms events are processed every tenth row during long reports.
                 If _rowIndex Mod 10 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
                 ' KeepOrder = 1 prints rows in record order. Any other value prints them in the
                 ' order given by each row's Order field.

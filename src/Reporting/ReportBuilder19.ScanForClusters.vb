@@ -9,7 +9,7 @@ Partial Friend NotInheritable Class ReportBuilder19
 			_model.NumActiveXs = _analysisData.DataSet.NumXs
 			If _exportWidth <> 0 Then
 				For _termIndex = 1 To _analysisData.DataSet.NumTerms
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 
 					_fullModel = DirectCast(_model.Clone(), Cox.CoxModelType)
 

@@ -86,7 +86,7 @@ Partial Friend NotInheritable Class ReportBuilder19
         ' _pageCount is the record index into _regData, running from 1 to RecordCount.
         For _pageCount = 1 To _analysisData.RecordCount
             ' Every 50th record lets the UI update the progress bar.
-            If _pageCount Mod 50 = 0 Then ProgressReporter.DoEvents2() 'progress bar
+            If _pageCount Mod 50 = 0 Then ProgressReporter.DoEvents() 'progress bar
             With _regData(_pageCount)
                 _currentRow = .Row
                 ' Records with Row ≤ 0 write nothing.

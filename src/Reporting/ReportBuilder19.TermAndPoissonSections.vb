@@ -100,7 +100,7 @@ Namespace Reporting
                 If _linesOnPage = 0 Then
                     _headerType.TitleRuler = _rulers(1)
                     ReportPrinter.WriteTitleBlock(_headerType)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     ReportPrinter.ApplyTabStops(_rulers(1), _headerType)
                     ReportPrinter.ApplyFormatting(_headerType, 1, 1)
                     ReportPrinter.WriteTitle2(StringTable.GetString(867185), 0, _headerType)

@@ -245,7 +245,7 @@ Partial Friend NotInheritable Class ReportBuilder21
 
         Call ValueTools.LoadInstructions(procIndex, _headerNames)
 
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
 
 
         Call LoadReportSettings()

@@ -175,7 +175,7 @@ Partial Friend NotInheritable Class ReportBuilder22
         For c = 1 To s.NumRows
             ' Yields to the UI every 1000 rows so long fits stay responsive.
             If c Mod 1000 = 0 Then
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
             End If
 			
             ' Rows with RowUsed of zero or less produce no point. m is also the point's label, and
@@ -279,7 +279,7 @@ Partial Friend NotInheritable Class ReportBuilder22
             End If
         Next c
 		
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
 		
         '------
         If n > 0 Then

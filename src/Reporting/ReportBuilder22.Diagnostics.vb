@@ -64,7 +64,7 @@ Partial NotInheritable Class ReportBuilder22
             RegressionEngine2.ComputePrediction(_displayMode, _currentObservation, Results)
             ' Every 200 rows the UI is pumped and a progress note is posted.
             If AlphaIndex Mod 200 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(570922) & CStr(Math.Abs(_displayMode)))
             End If
             ' The shift runs for every row, including rows with a missing actual, so slot k holds
@@ -211,7 +211,7 @@ Partial NotInheritable Class ReportBuilder22
                 Next
             End If
         End If
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         If Results.AAPErrorN > 0 Then
             ' The result is a percent: a summed ratio of 1.5 over 30 rows gives 5.
             Results.AAPError = Results.AAPError / Results.AAPErrorN * 100
@@ -235,7 +235,7 @@ Partial NotInheritable Class ReportBuilder22
             ArraySorter.Sort(Results.NumNoMissResid, Results.A.Resid)
             Sampler.ComputeWilkProb((Results.NumNoMissResid), Results.A.Resid, Results.SWilk, Results.SWilkProb, _lineStyleIndex)
             Sampler.AndersonDarling((Results.NumNoMissResid), Results.A.Resid, 2, Results.AD, Results.ADProb, _lineStyleIndex)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         End If
         Results.PressR2 = -1.7E+308
         If Results.Press > 0 Then

@@ -116,7 +116,7 @@ Partial Friend NotInheritable Class ReportBuilder22
         ' With NoInt set, one column fewer is printed.
         PrintFormat.NumColumns = Results.NAX1 - Results.Mdl.NoInt
         PrintFormat.MaxRows = ReportSettings.PageLayout.PageLimit
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         PrintFormat.MaxColumns = 5
         ReportPrinter.SetRulerSixTabStops(ruler, 7, 0.5R, 1.75R, 3.0R, 4.25R, 5.5R, _
                             6.75R, 7.0R, 0, 1, 1, 1, 1, 1, 1)

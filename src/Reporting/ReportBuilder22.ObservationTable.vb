@@ -70,7 +70,7 @@ Partial Friend NotInheritable Class ReportBuilder22
         ' long runs stay responsive.
         For AlphaIndex = 1 To Results.Nobs
             If AlphaIndex Mod 100 = 0 Then
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
                 With _panelForm
                     NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(906080) & CStr(AlphaIndex) & StringTable.GetString(325985) & CStr(Results.Nobs))
                 End With

@@ -343,7 +343,7 @@ Partial Friend NotInheritable Class ReportBuilder23
             GoTo ErrHandler2
         End If
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ReportPrinter.ResetDocument(_header)
 
         ' Matches the condition for the term table and term section written further down.
@@ -354,7 +354,7 @@ Partial Friend NotInheritable Class ReportBuilder23
         End If
 
         InitRulers()
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         NoteWriter.AppendText(_notesPanel.RichTextBox_Notes, StringTable.GetString(852774))
 

@@ -13,7 +13,7 @@ Partial Friend NotInheritable Class ReportBuilder23
         _linesOnPage = 0
         For _rowIndex = 1 To _analysis.RecordCount
             ' Pumping events every 10 rows keeps the form responsive during long listings.
-            If _rowIndex Mod 10 = 0 Then ProgressReporter.DoEvents2()
+            If _rowIndex Mod 10 = 0 Then ProgressReporter.DoEvents()
             ' *******************************************************
             ' *** Initialize
             ' *******************************************************

@@ -19,7 +19,7 @@ Partial Friend NotInheritable Class ReportBuilder23
                 _header.TitleRuler = _rulers(1)
 
                 ReportPrinter.WriteTitleBlock(_header)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 ReportPrinter.ApplyTabStops(_rulers(1), _header)
                 ReportPrinter.ApplyFormatting(_header, 1, 1)

@@ -108,7 +108,7 @@ Partial Friend NotInheritable Class ReportBuilder23
         ' Fill in the values
         For _lineWidth = 1 To _analysis.RecordCount
             ' Keep screen active
-            If _lineWidth Mod 50 = 0 Then Call ProgressReporter.DoEvents2()
+            If _lineWidth Mod 50 = 0 Then Call ProgressReporter.DoEvents()
             With _records(_lineWidth)
                 _rowIndex2 = .Row
                 ' Records with a row of zero or less have no worksheet row and are skipped.

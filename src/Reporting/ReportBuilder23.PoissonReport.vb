@@ -15,7 +15,7 @@ Partial Friend NotInheritable Class ReportBuilder23
             If _linesOnPage = 0 Then
                 _header.TitleRuler = _rulers(1)
                 Call ReportPrinter.WriteTitleBlock(_header)
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
                 Call ReportPrinter.ApplyTabStops(_rulers(1), _header)
                 Call ReportPrinter.ApplyFormatting(_header, 1, 1)
                 Call ReportPrinter.WriteTitle2(StringTable.GetString(867281), 0, _header)

@@ -34,7 +34,7 @@ Partial Friend NotInheritable Class ReportBuilder23
 		For _rowIndex2 = 1 To _rowCount
 			' Every 20 rows the UI is pumped and a progress note is appended.
 			If _rowIndex2 Mod 20 = 0 Then
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				Call NoteWriter.AppendText(_notesPanel.RichTextBox_Notes, StringTable.GetString(920181) & CStr(_rowIndex2))
 			End If
 			If FilterEngine.IsRowAllowed(_rowIndex2) Then
@@ -164,7 +164,7 @@ Partial Friend NotInheritable Class ReportBuilder23
 				_analysis.NDel = _analysis.NDel + 1
 			End If
 		Next _rowIndex2
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		' Fitting needs at least one case and a positive summed weight of failures plus censored
 		' rows. Outliers add nothing to SumDF.
 		If _analysis.NCases <= 0 Or _analysis.SumDF <= 0 Then

@@ -20,7 +20,7 @@ Partial Friend NotInheritable Class ReportBuilder23
                 ' that of the model without it; comparing it with the full fit gives the term's
                 ' contribution.
                 For _termIndex = 1 To _analysis.DataSet.NumTerms
-                    Call ProgressReporter.DoEvents2()
+                    Call ProgressReporter.DoEvents()
                     _currentModel = CType(_coxModel.Clone(), Cox.CoxModelType)
                     _currentModel.XDNum = New Integer(_analysis.DataSet.NumXs) {}
                     _colIndex = 0

@@ -15,14 +15,14 @@ Partial Friend NotInheritable Class ReportBuilder23
   _header.FirstSectionTitle = 1
   For _rowIndex = 1 To _analysis.RecordCount
    ' Yields to the UI every 10 rows so long tables do not freeze the form.
-   If (_rowIndex Mod 10 = 0) Then Call ProgressReporter.DoEvents2()
+   If (_rowIndex Mod 10 = 0) Then Call ProgressReporter.DoEvents()
    '---------------------------------------------------
    ' Set Ordered data (ROI)
    '---------------------------------------------------
    If (_analysis.InputType = 1) Then _rowIndex2 = _rowIndex Else _rowIndex2 = _records(_rowIndex).Order
    If (_linesOnPage = 0) Then
     _header.TitleRuler = _rulers(9)
-    Call ProgressReporter.DoEvents2()
+    Call ProgressReporter.DoEvents()
     Call ReportPrinter.WriteTitleBlock(_header)
     Call ReportPrinter.ApplyTabStops(_rulers(9), _header)
     Call ReportPrinter.ApplyFormatting(_header, 1, 1)
@@ -65,7 +65,7 @@ Private Sub WriteDataRows()
   _lengthLimit = 0
   _header.FirstSectionTitle = 1
   For _rowIndex2 = 1 To _analysis.RecordCount
-   If (_rowIndex2 Mod 50 = 0) Then Call ProgressReporter.DoEvents2()
+   If (_rowIndex2 Mod 50 = 0) Then Call ProgressReporter.DoEvents()
    ' The array is re-created for each record, so a cell whose estimate is negative stays empty
    ' instead of keeping the previous row's value.
    ReDim _rowValues(5)

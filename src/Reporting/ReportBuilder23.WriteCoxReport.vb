@@ -24,7 +24,7 @@ Partial Friend NotInheritable Class ReportBuilder23
 				'Print The form header.
 				_header.TitleRuler = _rulers(1)
 				ReportPrinter.WriteTitleBlock(_header)
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				'Print the report section titles.
 				ReportPrinter.ApplyTabStops(_rulers(1), _header)
 				ReportPrinter.ApplyFormatting(_header, 1, 1)

@@ -177,7 +177,7 @@ Partial Friend NotInheritable Class ReportBuilder24
          ' Yields to the UI every 1000 rows so long runs stay responsive; the call after the loop
          ' covers the remainder.
          If J Mod 1000 = 0 Then
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
          End If
 
          Dim K As Integer = _modelResults.A.RowUsed(J)
@@ -291,7 +291,7 @@ Partial Friend NotInheritable Class ReportBuilder24
          End If
 
       Next J
-      ProgressReporter.DoEvents2()
+      ProgressReporter.DoEvents()
 
       ' When no row yields a point, nothing is written. Otherwise NumRows is cut to the points
       ' actually filled, so the unused tail of PlotArr is not read as data.

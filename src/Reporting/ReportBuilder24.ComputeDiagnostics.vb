@@ -73,7 +73,7 @@ Partial Friend NotInheritable Class ReportBuilder24
 
             ' Every 200 rows the UI is given time and the current row is noted.
             If (_alphaIndex Mod 200 = 0) Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(570922) & Math.Abs(_cursorIndex))
             End If
 
@@ -213,7 +213,7 @@ Partial Friend NotInheritable Class ReportBuilder24
             End If
         End If
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ' The mean ratio becomes a percentage, e.g. a sum of 0.5 over 10 rows gives 5.
         If _modelResults.AAPErrorN > 0 Then _modelResults.AAPError = (_modelResults.AAPError / _modelResults.AAPErrorN) * 100
@@ -244,7 +244,7 @@ Partial Friend NotInheritable Class ReportBuilder24
             ArraySorter.Sort(_modelResults.NumNoMissResid, _modelResults.A.Resid)
             Sampler.ComputeWilkProb((_modelResults.NumNoMissResid), _modelResults.A.Resid, _modelResults.SWilk, _modelResults.SWilkProb, _topMargin)
             Sampler.AndersonDarling((_modelResults.NumNoMissResid), _modelResults.A.Resid, 2, _modelResults.AndersonDarling, _modelResults.ADProb, _topMargin)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         End If
 
         _modelResults.PressR2 = -1.7E+308

@@ -129,7 +129,7 @@ Namespace Reporting
             PrintFormat.NumRows = _modelResults.Nobs
             PrintFormat.NumColumns = _modelResults.NAX1 - _modelResults.Mdl.NoInt
             PrintFormat.MaxRows = ReportSettings.PageLayout.PageLimit
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             PrintFormat.MaxColumns = 5
 

@@ -58,7 +58,7 @@ Partial Friend NotInheritable Class ReportBuilder24
             ' Every 100th observation yields to the message loop and reports progress as "index of
             ' Nobs".
             If (_alphaIndex Mod 100) = 0 Then
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
                 NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(906080) & _alphaIndex & StringTable.GetString(325985) & _modelResults.Nobs)
             End If
             ' The stored row number may be negative; only its absolute value is printed.

@@ -54,7 +54,7 @@ Partial Friend NotInheritable Class ReportBuilder25
         Next
         ReportPrinter.WriteBlankLine(_cell)
         ReportPrinter.WriteBlankLine(_cell)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
     End Sub
 
     Private Sub WriteRuleTable()

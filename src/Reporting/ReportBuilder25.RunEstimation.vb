@@ -317,7 +317,7 @@ Partial Friend NotInheritable Class ReportBuilder25
             End With
         Next
 
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
         ' Fitting needs more rows than parameters.
         If _settings.RowCount <= _settings.BetaCount Then
             _outputPath = StringTable.GetString(1077121)
@@ -334,7 +334,7 @@ Partial Friend NotInheritable Class ReportBuilder25
         For _sectionIndex = 1 To _settings.RowCount
 
             If _sectionIndex Mod 100 = 0 Then
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
             End If
 
             ' ReadRecord sets _pageHeight. Complete records (0) are kept. Records with only the
@@ -380,7 +380,7 @@ Partial Friend NotInheritable Class ReportBuilder25
             End If
 
         Next
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
 
         ' This count includes rows kept with a missing actual value.
         If _linePosition <= _settings.BetaCount Then
@@ -476,7 +476,7 @@ Partial Friend NotInheritable Class ReportBuilder25
             End If
         Next
 
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
 
         Call ReportPrinter.ResetDocument(_cell)
         Call InitializeRulers()
@@ -502,7 +502,7 @@ Partial Friend NotInheritable Class ReportBuilder25
 
         For _sectionIndex = 1 To _settings.RowCount
             If _sectionIndex Mod 100 = 0 Then
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
             End If
             Call ParameterOptimizer.EvaluateRow(1, _sectionIndex, _settings, _matrix, _
                 _observedValues(_sectionIndex), _expectedValues(_sectionIndex))
@@ -729,7 +729,7 @@ Partial Friend NotInheritable Class ReportBuilder25
 
         Call AccumulateWeights()
 
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
 
         Call ReportPrinter.ReserveSectionSlots(_passCount, _cycleLimit, _sectionLists, _sectionNames)
 

@@ -43,7 +43,7 @@ Partial Friend NotInheritable Class ReportBuilder25
                 ' The width grows with the number of points; for example, 5 points gives 12 + 5 =
                 ' 17.
                 ReportSettings.PageLayout.OutputWidth = 12 + _settings.PointCount
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
 
                 _cell.TitleRuler = _rulers(1)
 
@@ -172,7 +172,7 @@ Partial Friend NotInheritable Class ReportBuilder25
         For _sectionIndex = 1 To _settings.PointCount
             'Show progress
 
-            If (_sectionIndex Mod 100) = 0 Then ProgressReporter.DoEvents2()
+            If (_sectionIndex Mod 100) = 0 Then ProgressReporter.DoEvents()
 
             ParameterOptimizer.SredbldXs6elm(1, _sectionIndex, _settings, _matrix, _maxDeviation, _minDeviation)
 

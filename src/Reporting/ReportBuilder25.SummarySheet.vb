@@ -72,7 +72,7 @@ Partial Friend NotInheritable Class ReportBuilder25
             If _sectionOpen = 0 Then
                 ReportSettings.PageLayout.OutputWidth = 20
 
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
                 _cell.TitleRuler = _rulers(1)
                 Call ReportPrinter.WriteTitleBlock(_cell)
                 Call ReportPrinter.ApplyTabStops(_rulers(1), _cell)
@@ -131,7 +131,7 @@ Partial Friend NotInheritable Class ReportBuilder25
 
                 ReportSettings.PageLayout.OutputWidth = 20
 
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
                 _cell.TitleRuler = _rulers(1)
                 Call ReportPrinter.WriteTitleBlock(_cell)
                 Call ReportPrinter.ApplyTabStops(_rulers(1), _cell)

@@ -47,7 +47,7 @@ Namespace Reporting
             For row = 1 To _statistics.RowCount
                 ' Every 1000 rows the UI gets a chance to update and a progress note is written.
                 If row Mod 1000 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(_notesPanel.RichTextBox_Notes, StringTable.GetString(570922) + CStr(row))
                 End If
                 If FilterEngine.IsRowAllowed(row) Then
@@ -64,7 +64,7 @@ Namespace Reporting
                 End If
             Next
             ReDim Preserve _statistics.Values(_statistics.Count)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' With no usable values the statistics are skipped and an error message is set, which
             ' also avoids dividing the mean by zero.
             If _statistics.Count > 0 Then

@@ -174,7 +174,7 @@ Partial Friend NotInheritable Class ReportBuilder26
         ReportPrinter.ResetDocument(_reportDocument)
 
         'Init. data set vars.
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         For variableIndex As Integer = 1 To _lineSpacing
 

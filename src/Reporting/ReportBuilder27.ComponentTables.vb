@@ -37,7 +37,7 @@ Namespace Reporting
                     If _rowIndex = 1 Then
                         Header.TitleRuler = _rulers(6)
                         Call ReportPrinter.WriteTitleBlock(Header)
-                        Call ProgressReporter.DoEvents2()
+                        Call ProgressReporter.DoEvents()
                         Call ReportPrinter.ApplyTabStops(_rulers(1), Header)
                         Call ReportPrinter.ApplyFormatting(Header, 1, 1)
                         Call ReportPrinter.WriteTitle2(ReportTexts(21) & StringTable.GetString(50054) & _projectName & StringTable.GetString(1743) & ReportTexts(42) & StringTable.GetString(50054) & CStr(_columnIndex - 1), 0, Header)
@@ -130,7 +130,7 @@ Namespace Reporting
                 If _cellCount = 0 Then
                     Header.TitleRuler = _rulers(6)
                     Call ReportPrinter.WriteTitleBlock(Header)
-                    Call ProgressReporter.DoEvents2()
+                    Call ProgressReporter.DoEvents()
                     Call ReportPrinter.ApplyTabStops(_rulers(1), Header)
                     Call ReportPrinter.ApplyFormatting(Header, 1, 1)
                     Call ReportPrinter.WriteTitle2(ReportTexts(2), 0, Header)

@@ -79,7 +79,7 @@ Partial Friend NotInheritable Class ReportBuilder27
         ' error handled at L1.
         RowCount2 = CInt(MathHelper.ReadDouble(PlotVariables(6).ParagraphValues(0)))
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ' The next row and the row limit start one past the entered count, so 10 gives 11.
         NextRow = RowCount2 + 1
         RowLimit = RowCount2 + 1
@@ -178,16 +178,16 @@ Partial Friend NotInheritable Class ReportBuilder27
         ReDim Parameters(MaxVarNo)
 
         ReportPrinter.ResetDocument(Header)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         InitializeRulers()
         SetPageTitle()
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ' The report body is built only when there is more than one observation and more than one
         ' primary variable. Otherwise only the input notes and settings are written.
         If CurrentVarGroup > 1 And FirstGroupCount > 1 Then 'this is the main portion of the procedure
             BuildStatistics()
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' Fewer than two active rows leave the analysis arrays unallocated: notes and settings only.
             If (FirstGroupCount2 > 1) And (FirstGroupCount > 1) Then
             If FirstSectionCount > 0 Then
@@ -195,17 +195,17 @@ Partial Friend NotInheritable Class ReportBuilder27
                 ' times.
                 SectionKind = 1
                 WriteProfileTable()
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
             If SecondSectionCount > 0 Then
                 SectionKind = 2
                 WriteProfileTable()
             End If
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             If ThirdSectionCount > 0 Then
                 SectionKind = 3
                 WriteProfileTable()
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
 
             'summary

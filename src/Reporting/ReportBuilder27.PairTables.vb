@@ -37,7 +37,7 @@ Partial Friend NotInheritable Class ReportBuilder27
 					If (_capacityValue = 0) Then
 						Header.TitleRuler = _rulers(6)
 
-						Call ProgressReporter.DoEvents2()
+						Call ProgressReporter.DoEvents()
 						Call ReportPrinter.WriteTitleBlock(Header)
 						Call ReportPrinter.ApplyTabStops(_rulers(1), Header)
 						Call ReportPrinter.ApplyFormatting(Header, 1, 1)

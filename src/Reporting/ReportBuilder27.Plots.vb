@@ -23,7 +23,7 @@ Namespace Reporting
             ' (2,3).
             If ColumnLimit > 1 Then
                 For XIndex = 1 To ColumnLimit - 1
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     For YIndex = XIndex + 1 To ColumnLimit
                         ' Mode 3 draws three plots per pair: group 1 masked, then group 2 masked,
                         ' then neither. Modes 1 and 2 draw only the first or the second of these.
@@ -54,7 +54,7 @@ Namespace Reporting
                         FirstGroupMask = -1 : SecondGroupMask = 0 : DrawScatterPlot()
                 End Select
             End If
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         End Sub
 
 

@@ -17,7 +17,7 @@ Namespace Reporting
             ' This yields to the UI every few rows during a long read.
             For RowIndex = 1 To CurrentVarGroup
                 If RowIndex Mod 4 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
 
                 ' -1 marks rows that are filtered out or not read. The second pass handles only 1
@@ -157,7 +157,7 @@ Namespace Reporting
 
                 For RowIndex = 1 To CurrentVarGroup
                     If RowIndex Mod 5 = 0 Then
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                     End If
 
                     Select Case _blockSizes(RowIndex)
@@ -275,7 +275,7 @@ Namespace Reporting
 
             End If
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ' Index 0 of each matrix collects margins and starts at zero only because the arrays
             ' were just allocated. _columnMeans holds shares of the grand total, e.g. 6 out of 200

@@ -17,7 +17,7 @@ Friend NotInheritable Partial Class ReportBuilder27
                 End If
             Next _columnIndex
         Next _rowIndex
-	ProgressReporter.DoEvents2()
+	ProgressReporter.DoEvents()
 
         ' Redim zero-fills both arrays, which the running totals in element 0 rely on.
         Redim _rightValues(FirstGroupCount2)
@@ -48,7 +48,7 @@ Friend NotInheritable Partial Class ReportBuilder27
                 Next _columnIndex
             Next _rowIndex
         End If
-	ProgressReporter.DoEvents2()
+	ProgressReporter.DoEvents()
 
         If SecondGroupCount > 0 Then 
 
@@ -61,7 +61,7 @@ Friend NotInheritable Partial Class ReportBuilder27
                 Next _columnIndex
             Next _rowIndex
         End If
-	ProgressReporter.DoEvents2()
+	ProgressReporter.DoEvents()
 
         For _rowIndex = 1 To FirstGroupCount2
             ' A zero-mass row keeps whatever scale it already had instead of dividing by zero.
@@ -97,7 +97,7 @@ Friend NotInheritable Partial Class ReportBuilder27
             _scaledBounds(0, _rowIndex) = 1.7E+308
             _scaledBounds(1, _rowIndex) = -1.7E+308
         Next _rowIndex
-	ProgressReporter.DoEvents2()
+	ProgressReporter.DoEvents()
 
         For _rowIndex = 1 To FirstGroupCount2
             For _columnIndex = 1 To FirstGroupCount
@@ -122,7 +122,7 @@ Friend NotInheritable Partial Class ReportBuilder27
                 End If
             Next _columnIndex
         Next _rowIndex
-	ProgressReporter.DoEvents2()
+	ProgressReporter.DoEvents()
 
 
         '   Find the total Variance
@@ -151,7 +151,7 @@ Friend NotInheritable Partial Class ReportBuilder27
                 Next _rowIndex
             Next _columnIndex
         End If
-	ProgressReporter.DoEvents2()
+	ProgressReporter.DoEvents()
 
         If SecondGroupCount > 0 Then 
             Redim RemainingCoordinates(SecondGroupCount, FirstGroupCount)
@@ -165,7 +165,7 @@ Friend NotInheritable Partial Class ReportBuilder27
                 Next _rowIndex
             Next _columnIndex
         End If
-	ProgressReporter.DoEvents2()
+	ProgressReporter.DoEvents()
     End Sub
 
 End Class

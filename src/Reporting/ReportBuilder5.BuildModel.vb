@@ -217,7 +217,7 @@ Namespace Reporting
                             ReportPrinter.InsertPageBreakIfNeeded(_header)
                             ReportSettings.PageLayout.CurrentPage = 0
                         End If
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                     End If
                 Next
             End With

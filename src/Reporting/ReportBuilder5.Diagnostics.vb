@@ -93,7 +93,7 @@ Partial Friend NotInheritable Class ReportBuilder5
             ' Every 200 rows the UI is pumped and the current row is logged.
             If _alphaIndex Mod 200 = 0 Then
 
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(570922) & Math.Abs(_sectionCount2))
 
@@ -366,7 +366,7 @@ Partial Friend NotInheritable Class ReportBuilder5
 
         End If
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         If _model.AAPErrorN > 0 Then
 
@@ -411,7 +411,7 @@ Partial Friend NotInheritable Class ReportBuilder5
 
             Sampler.AndersonDarling((_model.NumNoMissResid), _model.A.Resid, 2, _model.AD, _model.ADProb, _gridRows)
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
         End If
 

@@ -131,7 +131,7 @@ Namespace Reporting
                 If _linesOnPage = 0 Then
                     _header.TitleRuler = _rulers(1)
                     ReportPrinter.WriteTitleBlock(_header)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     ReportPrinter.ApplyTabStops(_rulers(1), _header)
                     ReportPrinter.ApplyFormatting(_header, 1, 1)
                     ReportPrinter.WriteTitle2(StringTable.GetString(867281), 0, _header)

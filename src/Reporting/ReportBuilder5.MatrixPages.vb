@@ -130,7 +130,7 @@ Namespace Reporting
             _materialPrint.NumRows = _model.Nobs
             _materialPrint.NumColumns = _model.NAX1 - _model.Mdl.NoInt
             _materialPrint.MaxRows = ReportSettings.PageLayout.PageLimit
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             _materialPrint.MaxColumns = 5
 

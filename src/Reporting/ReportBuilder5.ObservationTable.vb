@@ -66,10 +66,10 @@ Namespace Reporting
             ' _alphaIndex is a field, so after the loop it keeps the last index reached.
             For _alphaIndex = 1 To _model.Nobs
 
-                ' Every hundredth observation yields to DoEvents2 and posts a note with the count
+                ' Every hundredth observation yields to DoEvents and posts a note with the count
                 ' so far. For example, at row 200 of 350 the note shows 200 and 350.
                 If (_alphaIndex Mod 100) = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
 
                     NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(906080) & _alphaIndex & StringTable.GetString(325985) & _model.Nobs)
                 End If

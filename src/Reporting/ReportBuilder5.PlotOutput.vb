@@ -154,7 +154,7 @@ Namespace Reporting
             For j = 1 To S.NumRows
                 ' Yields to the progress reporter every 1000 rows during long loops.
                 If j Mod 1000 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
                 ' RowUsed is read for every j up to Nobs. Only a positive value marks a row that
                 ' entered the model. That value is the row id used for the label and for X in
@@ -278,7 +278,7 @@ Namespace Reporting
                     End Select
                 End If
             Next j
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' No plot is written when every row was unused or missing.
             If m > 0 Then
                 ' The writer should see only the m filled points, not Nobs, since some rows were

@@ -423,14 +423,14 @@ Partial Friend NotInheritable Class ReportBuilder6
                 RunResidualDiagnostics()
                 If (Len(_regressionModel.FormError) > 0) Then GoTo L2
 
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(897219))
 
                 If _dataBlocks(232).Values(0) <> 0 Then
                     plotTitle = StringTable.GetString(897462) & _regressionModel.Mdl.VLab(_regressionModel.YPos)
                     plotSubtitle = StringTable.GetString(567891) & _regressionModel.Mdl.VLab(_regressionModel.YPos)
                     PlotRenderer.CreateHistogram("", _dataBlocks(84).Values(0), _dataBlocks(85).Values(0), _dataBlocks(84).SelectedIndex, _colorIndex, _labels, _regressionModel.NumNoMissResid, _regressionModel.A.Resid, plotTitle, plotSubtitle, _panel)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
                 If _dataBlocks(231).Values(0) <> 0 Then
                     probPlotTitle = StringTable.GetString(567891) & _regressionModel.Mdl.VLab(_regressionModel.YPos)
@@ -480,7 +480,7 @@ Partial Friend NotInheritable Class ReportBuilder6
                     Next _alphaIndex
                 End If
 
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
 
 
@@ -493,7 +493,7 @@ Partial Friend NotInheritable Class ReportBuilder6
                     ReportPrinter.InsertPageBreakIfNeeded(_header)
                     ReportSettings.PageLayout.CurrentPage = 0
                 End If
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
         Next _fontSize
 

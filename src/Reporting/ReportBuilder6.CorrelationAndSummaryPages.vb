@@ -175,7 +175,7 @@ Partial Friend NotInheritable Class ReportBuilder6
                     _header.TitleRuler = _rulers(1)
                     Call ReportPrinter.WriteTitleBlock(_header)
 
-                    Call ProgressReporter.DoEvents2()
+                    Call ProgressReporter.DoEvents()
                     Call ReportPrinter.ApplyTabStops(_rulers(1), _header)
 
                     Call ReportPrinter.ApplyFormatting(_header, 1, 1)

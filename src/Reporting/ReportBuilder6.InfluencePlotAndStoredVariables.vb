@@ -132,7 +132,7 @@ Partial Friend NotInheritable Class ReportBuilder6
 				' Yields to the UI every 1000 rows so long fits don't freeze the form. The final
 				' call after the loop covers the remainder.
 				If (rowIndex Mod 1000) = 0 Then
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 				End If
 				' A row number of zero or less means the row was not used in the fit, and it gets
 				' no point.
@@ -243,7 +243,7 @@ Partial Friend NotInheritable Class ReportBuilder6
 					End Select
 				End If
 			Next
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			If pointCount > 0 Then
 				' NumRows is narrowed to the points actually filled, so the plot reads no empty
 				' entries. When no row qualifies, nothing is written.

@@ -53,7 +53,7 @@ Friend NotInheritable Partial Class ReportBuilder6
             ' This yields to the message loop and posts progress every 100 observations. With 250
             ' observations, notes appear at 100 and 200 only.
             If _outlierCount Mod 100 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 PanelObj = _panel
                 RichTextBoxObj = PanelObj.RichTextBox_Notes
                 NoteWriter.AppendText(RichTextBoxObj, StringTable.GetString(906080) & CStr(_outlierCount) & StringTable.GetString(325985) & CStr(_regressionModel.Nobs))

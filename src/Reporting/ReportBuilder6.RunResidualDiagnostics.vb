@@ -69,7 +69,7 @@ Namespace Reporting
                 RegressionEngine2.ComputePrediction(_responseCount, _currentObservation, _regressionModel)
                 ' Yields to the UI and reports progress every 200 rows.
                 If _outlierCount Mod 200 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & Math.Abs(_responseCount))
                 End If
                 ' Shift register: after the shift, _values(k) is the residual k rows back. The
@@ -223,7 +223,7 @@ Namespace Reporting
                     Next
                 End If
             End If
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             If _regressionModel.AAPErrorN > 0 Then
                 ' Mean absolute percent error. For example, a total of 2.5 over 50 rows gives 5.
                 _regressionModel.AAPError = _regressionModel.AAPError / _regressionModel.AAPErrorN * 100
@@ -252,7 +252,7 @@ Namespace Reporting
                 ArraySorter.Sort(_regressionModel.NumNoMissResid, _regressionModel.A.Resid)
                 Sampler.ComputeWilkProb((_regressionModel.NumNoMissResid), _regressionModel.A.Resid, _regressionModel.SWilk, _regressionModel.SWilkProb, _iterationCount)
                 Sampler.AndersonDarling((_regressionModel.NumNoMissResid), _regressionModel.A.Resid, 2, _regressionModel.AD, _regressionModel.ADProb, _iterationCount)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
             ' PRESS R-squared stays missing when PRESS is 0. Otherwise it is clamped at 0; for
             ' example, PRESS 30 with SST 100 gives 0.7.

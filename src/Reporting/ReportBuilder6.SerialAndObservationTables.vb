@@ -133,7 +133,7 @@ Partial Friend NotInheritable Class ReportBuilder6
         ' The intercept column is left out when NoInt is set.
         _matPrinter.NumColumns = _regressionModel.NAX1 - _regressionModel.Mdl.NoInt
         _matPrinter.MaxRows = ReportSettings.PageLayout.PageLimit
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         _matPrinter.MaxColumns = 5
         _matPrinter.LabelRuler = _rulers(9)
         _matPrinter.DataRuler = _rulers(9)

@@ -147,7 +147,7 @@ Partial Friend NotInheritable Class ReportBuilder8
    Private Sub StartNewPage()
       ' The title ruler must be set before WriteTitleBlock uses it.
       _document.TitleRuler = _rulers(6)
-      Call ProgressReporter.DoEvents2()
+      Call ProgressReporter.DoEvents()
       Call ReportPrinter.WriteTitleBlock(_document)
       Call ReportPrinter.ApplyTabStops(_rulers(1), _document)
       ' Formatting 1, 1 applies only to the title. It is set back to 0, 0 after the column

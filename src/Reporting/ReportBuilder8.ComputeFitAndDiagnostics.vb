@@ -205,7 +205,7 @@ Partial Friend NotInheritable Class ReportBuilder8
             Call ArraySorter.Sort(CInt(_regression.N), _standardErrors)
             Call Sampler.ComputeWilkProb(CInt(_regression.N), _standardErrors, _regression.SWilk, _regression.SWilkProb, _yCount)
             Call Sampler.AndersonDarling(CInt(_regression.N), _standardErrors, 2, _regression.AD, _regression.ADProb, _yCount)
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
         End If
         If (_regression.Press > 0) Then
             If (_regression.AX(4) > ReportSettings.Epsilon) Then

@@ -21,7 +21,7 @@ Partial Friend NotInheritable Class ReportBuilder8
 
             _document.TitleRuler = _rulers(6)
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ReportPrinter.WriteTitleBlock(_document)
 
@@ -159,7 +159,7 @@ Partial Friend NotInheritable Class ReportBuilder8
 
             _document.TitleRuler = _rulers(6)
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ReportPrinter.WriteTitleBlock(_document)
 

@@ -17,7 +17,7 @@ Namespace Reporting
             If [Step] = 0 Then
 
                 _document.TitleRuler = _rulers(6)
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
                 Call ReportPrinter.WriteTitleBlock(_document)
                 Call ReportPrinter.ApplyTabStops(_rulers(1), _document)
                 Call ReportPrinter.ApplyFormatting(_document, 1, 1)

@@ -10,7 +10,7 @@ Namespace Reporting
             _document.FirstSectionTitle = 1
             If [Step] = 0 Then
                 _document.TitleRuler = _rulers(6)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 ReportPrinter.WriteTitleBlock(_document)
                 ReportPrinter.ApplyTabStops(_rulers(1), _document)
                 ReportPrinter.ApplyFormatting(_document, 1, 1)

@@ -13,7 +13,7 @@ Namespace Reporting
             ' Step is set to 0 just above, so the heading block runs on every call.
             If [Step] = 0 Then
                 _document.TitleRuler = _rulers(6)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 ReportPrinter.WriteTitleBlock(_document)
                 ReportPrinter.ApplyTabStops(_rulers(1), _document)
                 ReportPrinter.ApplyFormatting(_document, 1, 1)

@@ -22,7 +22,7 @@ Partial Friend NotInheritable Class ReportBuilder8
         '1st section title on same page as parameters
         If [Step] = 0 Then
             'print beta params and tests
-            _document.TitleRuler = _rulers(6) : ProgressReporter.DoEvents2()
+            _document.TitleRuler = _rulers(6) : ProgressReporter.DoEvents()
             ReportPrinter.WriteTitleBlock(_document)
             ReportPrinter.ApplyTabStops(_rulers(1), _document)
             ReportPrinter.ApplyFormatting(_document, 1, 1)

@@ -206,7 +206,7 @@ Partial Friend NotInheritable Class ReportBuilder8
             ' must run first.
             Call ComputeFitAndDiagnostics()
 
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
             Call NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(952299))
 
             _storedProcParams.Formtype = FENBEFEN.Enums._FormType.ScatPlotFrm1
@@ -413,7 +413,7 @@ Partial Friend NotInheritable Class ReportBuilder8
                 ReportSettings.PageLayout.CurrentPage = 0
             End If
 
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
 
         Next _sortFlag
 

@@ -15,7 +15,7 @@ Friend NotInheritable Partial Class ReportBuilder8
         ' [Step] is set to 0 just above, so this header block runs on every call.
         If [Step] = 0 Then
             _document.TitleRuler = _rulers(6)
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
             Call ReportPrinter.WriteTitleBlock(_document)
             Call ReportPrinter.ApplyTabStops(_rulers(1), _document)
             Call ReportPrinter.ApplyFormatting(_document, 1, 1)

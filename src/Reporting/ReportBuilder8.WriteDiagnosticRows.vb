@@ -123,7 +123,7 @@ Partial Friend NotInheritable Class ReportBuilder8
         For _sortCount = 1 To Dimension
             ' Yielding to the message loop every 100 rows keeps the window responsive on long
             ' tables. With 250 rows this happens at rows 100 and 200.
-            If (_sortCount Mod 100 = 0) Then ProgressReporter.DoEvents2()
+            If (_sortCount Mod 100 = 0) Then ProgressReporter.DoEvents()
             Select Case _labelCount
                 Case 13, 14
                     _currentRow.XV = _regression.XVals(_sortCount)

@@ -21,7 +21,7 @@ Partial Friend NotInheritable Class ReportBuilder9
         InitializeRulers()
         ValueTools.LoadStrings(procNo, Labels06)
 		Text19 = CStr(Entries(24).EV(0))
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		ControlChartRules.ParseSampleText(Entries(23).EV(0), Number115, Real35)
 		ControlChartRules.ParseSampleText(Entries(3).EV(0), Number115, Real34)
 
@@ -69,7 +69,7 @@ Partial Friend NotInheritable Class ReportBuilder9
         End If
         Number108 = 0
         ReportSettings.PageLayout.OutputWidth = 100
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ReportPrinter.ResetDocument(CurrentHeight)
         Number107 = 1
         CurrentItem.FactorCount = 0
@@ -138,7 +138,7 @@ Partial Friend NotInheritable Class ReportBuilder9
         Next
 
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         Number57 = CellWriter.GetCount()
         _rowCount = Number57
         Number91 = 1
@@ -187,27 +187,27 @@ Partial Friend NotInheritable Class ReportBuilder9
         Number87 = Number88
         Text12 = ""
         Text11 = ""
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         TableBuilder.DeriveFormulas(CurrentItem, _factors, Number88, Number89, Indices15, Grid02, Labels05, Indices04, Grid03)
         InitializeNotes()
         ' InitializeNotes and RunAnalysis report failure only by setting Text18, so this check
         ' must follow each call.
         If Len(Text18) > 0 Then GoTo ShowMessage
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ComputeLineValues()
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         RunAnalysis()
         If Len(Text18) > 0 Then GoTo ShowMessage
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ' No output sections are written without at least one valid observation.
         If CurrentItem.ValidCount > 0 Then
             ComputeSolution()
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             If Number104 <> 0 Then BuildReport()
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             If Number102 <> 0 Then BuildFactorBoxPlots()
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             If Number103 <> 0 Then BuildLevelBoxPlots()
             ' Number108 is reset near the top, so the first-page header is set once per run.
             If Number108 = 0 Then
@@ -217,7 +217,7 @@ Partial Friend NotInheritable Class ReportBuilder9
                 CurrentHeight.Ptt.Line1a = StringTable.GetString(1069699)
                 ReportSettings.PageLayout.PageBreakFlag = 0
             End If
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' With several responses, the title lists them all.
             If Number110 = 1 Then
                 ReDim Indices01(1)
@@ -227,21 +227,21 @@ Partial Friend NotInheritable Class ReportBuilder9
             End If
             CurrentHeight.Ptt.Line1b = CellWriter.BuildVariableList(Number110, Indices01, Number112, 0, 0)
             WriteStandardSectionsPage()
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             If Number105 <> 0 Then WriteSummaryRows()
             If IntegerValue101 <> 0 Then WriteGroupMeans()
             If Number100 <> 0 Then WriteVarianceTable()
             If Number117 = 0 Then
                 If Number99 <> 0 Then BuildSectionTable()
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 If Number98 <> 0 Then WriteVarianceIntervals()
                 If Number97 <> 0 Then WriteVarianceComponents()
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
 
             If Number96 <> 0 Then WriteDetailRows()
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             If Number104 <> 0 Or Number102 <> 0 Or Number103 <> 0 Then
                 Number75 = Number76 + Number77 + Number78 + Number79 + Number80 + Number81
@@ -286,7 +286,7 @@ Partial Friend NotInheritable Class ReportBuilder9
                 CurrentHeight.PictureSizeFlag = 0
                 ReportPrinter.ResolveSettings(Number75, Labels06(77), 77, 76, 9, Labels07, Number74, Labels06, Rulers, SectionLists, CurrentHeight)
             End If
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         End If
         ' Runs even when no valid observations were found, so settings are always written.
         ReportPrinter.ReserveSectionSlots(0, Number74, SectionLists, Labels06)

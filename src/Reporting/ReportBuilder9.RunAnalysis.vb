@@ -22,15 +22,15 @@ Namespace Reporting
                 End If
             Next
 
-            ' DoEvents2 lets the form process messages during the long loops, so the notes panel
+            ' DoEvents lets the form process messages during the long loops, so the notes panel
             ' updates while this runs.
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             Indices15(Number88) = 0
             Indices14(Number88) = 1
             ' One column for each coded degree of freedom, plus a final column for the response.
             Number71 = 1 + Number73
             Solve()
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ReDim Samples13(Number71)
 
@@ -59,7 +59,7 @@ Namespace Reporting
 
                 If Number64 Mod 50 = 0 Then
                     NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(895913) & Number63)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
 
                 Indices06(1) = TableBuilder.FindValue(_cells(Number64), _dimensions(1), 1, _factors(1).Var.DataType, Grid04)
@@ -202,7 +202,7 @@ Namespace Reporting
 
                                 If Number116 Mod 50 = 0 Then
                                     NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(1069724) & Number116 & StringTable.GetString(1069773) & Number64 & StringTable.GetString(1069786) & Number107)
-                                    ProgressReporter.DoEvents2()
+                                    ProgressReporter.DoEvents()
                                 End If
 
                                 ' Subtracting the first-pass means gives centred cross products,
@@ -235,7 +235,7 @@ Namespace Reporting
 
             Number49 = 0
             NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(895981))
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             For Number72 = 1 To CurrentItem.TermCount
                 If Indices15(Number72) = 1 Then
@@ -244,7 +244,7 @@ Namespace Reporting
                     For Number47 = Number48 To Number49
                         If Number47 Mod 1 = 0 Then
                             NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(1069795) & Number47 & StringTable.GetString(1069822) & Number72)
-                            ProgressReporter.DoEvents2()
+                            ProgressReporter.DoEvents()
                         End If
                         ' Pivoting every included column leaves the full-model residual sum of
                         ' squares in the response diagonal at (Number70, Number69).
@@ -264,10 +264,10 @@ Namespace Reporting
             For Number45 = 1 To CurrentItem.TermCount
                 If Indices15(Number45) = 1 Then
 
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     Number46 = Number46 + 1
                     NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(896125) & Number46)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
 
                     ' The first term sees Matrix04 and Indices21 exactly as the full sweep left
                     ' them. Every later term restores the full-model matrix from Matrix05 and sets
@@ -285,7 +285,7 @@ Namespace Reporting
                     For Number47 = Number48 To Number49
                         If Number47 Mod 1 = 0 Then
                             NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(1069795) & Number47 & StringTable.GetString(1069822) & Number45)
-                            ProgressReporter.DoEvents2()
+                            ProgressReporter.DoEvents()
                         End If
                         MatrixInversion.SignedPivotInverse(Number47, Number71, Matrix04, Indices21)
                     Next
@@ -313,7 +313,7 @@ Namespace Reporting
                 End If
             Next
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             If Samples07(Number88) < 0 Then
                 Samples07(Number88) = 0

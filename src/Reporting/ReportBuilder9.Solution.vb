@@ -7,7 +7,7 @@ Partial Friend NotInheritable Class ReportBuilder9
 
         Samples15(0) = Samples14(Number71)
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ' Back-substitution runs from the last coefficient down, so each one only uses
         ' coefficients already solved above it.
         For Number116 = Number50 To 1 Step -1
@@ -32,7 +32,7 @@ Partial Friend NotInheritable Class ReportBuilder9
             End If
         Next Number116
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ' The intercept in slot 0 is reduced by each coefficient times its entry in Samples14.
         For Number116 = 1 To Number50
             MatrixPrinter.MapToBlockIndex(Number71, Number116, Number42, Number41)
@@ -40,7 +40,7 @@ Partial Friend NotInheritable Class ReportBuilder9
             Samples15(0) = Samples15(0) - Samples15(Number116) * Samples14(Number116)
         Next Number116
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         Number37 = 1
         ReDim Indices22(Number36)
         ReDim Samples05(Number36)
@@ -53,11 +53,11 @@ Partial Friend NotInheritable Class ReportBuilder9
             If Indices19(Number62) > 0 Then Indices22(Number62) = 1
         Next Number62
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         For Number62 = 1 To _totalCells
             If Number62 Mod 10 = 1 Then
                 NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(896291) & CStr(Number62))
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
 
             TableBuilder.DecomposeIndexByRadix(Number62, CDbl(Number36), CurrentItem, _dimensions, Indices11, _factors)
@@ -126,7 +126,7 @@ Partial Friend NotInheritable Class ReportBuilder9
             Next Number32
         Next Number62
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ReDim Indices11(CurrentItem.FactorCount)
         TableBuilder.ComputeWeightedSumOfModel(CurrentItem, Indices11, Indices07, Number62)
 
@@ -135,7 +135,7 @@ Partial Friend NotInheritable Class ReportBuilder9
             If Samples13(Number32) <> 0.0# Then Samples05(0) = Samples05(0) + Samples15(Number32) * Samples14(Number32)
         Next Number32
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ' Slot 0 holds the overall total count.
         Indices19(0) = CurrentItem.TotalCount
 

@@ -389,7 +389,7 @@ Partial Module ReportPrinter
 
 
     Public Sub AddSectionEntry(ByRef Id As Integer, ByRef SectionId As Integer, ByRef SectionListIndex As Integer, ByRef SectionList() As ReportTypes.SectionListType)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ' The index is advanced before storing, so it always points at the last filled entry and
         ' equals the array's upper bound. The array grows by one element per call.
         SectionListIndex = SectionListIndex + 1

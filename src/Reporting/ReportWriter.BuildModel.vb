@@ -279,7 +279,7 @@ Partial Friend NotInheritable Class ReportWriter
             GoTo ShowMessage
         End If
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ReportPrinter.ResetDocument(Header)
 
         ' _fontSize is 1 only when Shift is 0 and one of the two term sections (printed below
@@ -291,7 +291,7 @@ Partial Friend NotInheritable Class ReportWriter
         End If
 
         InitializeRulers()
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(852774))
         ' FitModel and RunStepwiseSearch report failure by leaving text in _model.Model, the same
@@ -355,7 +355,7 @@ Partial Friend NotInheritable Class ReportWriter
                 ' With an intercept, slot 1 is skipped, and _activeIndex is shifted down:
                 ' ActiveIndex 3 gives 2.
                 If Not (_model.ModelType.Intercept <> 0 And ActiveIndex = 1) Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     _activeIndex = ActiveIndex - _model.ModelType.Intercept
                     BuildScatterPlot(ActiveIndex, 6, 178, 179, 14)
                 End If
@@ -383,7 +383,7 @@ Partial Friend NotInheritable Class ReportWriter
             For ActiveIndex = 1 To _subModel.NumActiveXs
                 NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(1071622) & ActiveIndex.ToString())
                 If Not (_model.ModelType.Intercept <> 0 And ActiveIndex = 1) Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     _activeIndex = ActiveIndex - _model.ModelType.Intercept
                     BuildScatterPlot(ActiveIndex, 5, 255, 256, 14)
                 End If

@@ -20,7 +20,7 @@ Partial Friend NotInheritable Class ReportWriter
 				Header.TitleRuler = _rulers(1)
 
 				ReportPrinter.WriteTitleBlock(Header)
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 
 				ReportPrinter.ApplyTabStops(_rulers(1), Header)
 

@@ -14,12 +14,12 @@ Partial Friend NotInheritable Class ReportWriter
             For RowIndex = 1 To _model.CountType.Total
                 ' The UI gets a chance to update every tenth row.
                 If RowIndex Mod 10 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
                 If _linesOnPage = 0 Then
                     'Nominal text (RULER 9)
                     Header.TitleRuler = _rulers(9)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     ReportPrinter.WriteTitleBlock(Header)
                     ReportPrinter.ApplyTabStops(_rulers(9), Header)
                     ReportPrinter.ApplyFormatting(Header, 1, 1)
@@ -84,12 +84,12 @@ Partial Friend NotInheritable Class ReportWriter
             Header.FirstSectionTitle = 1
             For RowIndex = 1 To _model.CountType.Total
                 If RowIndex Mod 10 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
                 If _linesOnPage = 0 Then
                     'Nominal text (RULER 9)
                     Header.TitleRuler = _rulers(9)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     ReportPrinter.WriteTitleBlock(Header)
                     ReportPrinter.ApplyTabStops(_rulers(9), Header)
                     ReportPrinter.ApplyFormatting(Header, 1, 1)

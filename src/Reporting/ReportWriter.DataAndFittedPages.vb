@@ -16,11 +16,11 @@ Namespace Reporting
 			For RowIndex = 1 To _model.CountType.Total
 
 				' Progress is updated every tenth row, as well as at each new page.
-				If RowIndex Mod 10 = 0 Then ProgressReporter.DoEvents2()
+				If RowIndex Mod 10 = 0 Then ProgressReporter.DoEvents()
 
 				If _linesOnPage = 0 Then
 					Header.TitleRuler = _rulers(9)
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 
 					ReportPrinter.WriteTitleBlock(Header)
 					ReportPrinter.ApplyTabStops(_rulers(9), Header)
@@ -98,11 +98,11 @@ Namespace Reporting
 
 			For RowIndex = 1 To _model.CountType.Total
 
-				If RowIndex Mod 10 = 0 Then ProgressReporter.DoEvents2()
+				If RowIndex Mod 10 = 0 Then ProgressReporter.DoEvents()
 
 				If _linesOnPage = 0 Then
 					Header.TitleRuler = _rulers(9)
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 
 					ReportPrinter.WriteTitleBlock(Header)
 					ReportPrinter.ApplyTabStops(_rulers(9), Header)

@@ -29,7 +29,7 @@ Namespace Reporting
             For RowIndex = 1 To _bootstrapReps
                 ' Every 20th row yields to the UI and appends the row number to the notes.
                 If RowIndex Mod 20 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(920181) & CStr(RowIndex))
                 End If
                 If FilterEngine.IsRowAllowed(RowIndex) Then
@@ -150,7 +150,7 @@ Namespace Reporting
                     End If
                 End If
             Next RowIndex
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' If SumFreq > 0, some row has a positive frequency and an exposure above 0, so
             ' SumExposure is nonzero before the division below.
             If _model.CountType.Total <= 0 Or _model.SumFreq <= 0 Then

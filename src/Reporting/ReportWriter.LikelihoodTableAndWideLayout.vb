@@ -19,7 +19,7 @@ Namespace Reporting
             Header.TitleRuler = _rulers(1) 'The frame will use the title's ruler.
             ReportPrinter.WriteTitleBlock(Header)
 
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
             Call ReportPrinter.ApplyTabStops(_rulers(1), Header)
 
             Call ReportPrinter.ApplyFormatting(Header, 1, 1)
@@ -89,7 +89,7 @@ Namespace Reporting
             Header.TitleRuler = _rulers(1) 'The frame will use the title's ruler.
             ReportPrinter.WriteTitleBlock(Header)
 
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
             Call ReportPrinter.ApplyTabStops(_rulers(1), Header)
 
             Call ReportPrinter.ApplyFormatting(Header, 1, 1)

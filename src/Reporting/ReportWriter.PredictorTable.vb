@@ -14,7 +14,7 @@ Namespace Reporting
                 If _linesOnPage = 0 Then
                     Header.TitleRuler = _rulers(1)
                     Call ReportPrinter.WriteTitleBlock(Header)
-                    Call ProgressReporter.DoEvents2()
+                    Call ProgressReporter.DoEvents()
 
                     Call ReportPrinter.ApplyTabStops(_rulers(1), Header)
                     Call ReportPrinter.ApplyFormatting(Header, 1, 1)

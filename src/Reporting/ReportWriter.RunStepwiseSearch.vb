@@ -20,7 +20,7 @@ Namespace Reporting
                     ' Drop-one fits that skip the intercept term. Each stores the log likelihood
                     ' of the model without that term.
                     For TermIndex = 1 + _model.ModelType.Intercept To _model.ModelType.NumTerms
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         _secondarySubModel = CType(_subModel.Clone(), FENBEFEN.PRSubModelType)
                         ReDim _secondarySubModel.IXD(_model.ModelType.NumXs)
                         ColumnIndex = 0

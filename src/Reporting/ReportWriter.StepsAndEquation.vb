@@ -14,7 +14,7 @@ Namespace Reporting
                 If _linesOnPage = 0 Then
                     Header.TitleRuler = _rulers(1)
                     ReportPrinter.WriteTitleBlock(Header)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     ReportPrinter.ApplyTabStops(_rulers(1), Header)
                     ReportPrinter.ApplyFormatting(Header, 1, 1)
                     ReportPrinter.WriteTitle2(StringTable.GetString(867185), 0, Header)
@@ -70,7 +70,7 @@ Namespace Reporting
                 If _linesOnPage = 0 Then
                     Header.TitleRuler = _rulers(1)
                     ReportPrinter.WriteTitleBlock(Header)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     ReportPrinter.ApplyTabStops(_rulers(1), Header)
                     ReportPrinter.ApplyFormatting(Header, 1, 1)
                     ReportPrinter.WriteTitle2(StringTable.GetString(867281), 0, Header)

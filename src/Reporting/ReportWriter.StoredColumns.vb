@@ -79,7 +79,7 @@ Partial Friend NotInheritable Class ReportWriter
 		For RowIndex = 1 To _model.CountType.Total
 			' Yields to the UI every 50 rows during long writes.
 			If RowIndex Mod 50 = 0 Then
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 			End If
 			If _model.CountType.Total > 0 Then
 				With Rows(RowIndex)

@@ -28,7 +28,7 @@ Partial Module ReportWriter3
 		For rowIndex = 1 To rowCount
 			If rowIndex Mod 50 = 0 Then
 				NoteWriter.AppendText(panel.RichTextBox_Notes, StringTable.GetString(920181) & rowIndex)
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 			End If
 			If FilterEngine.IsRowAllowed(rowIndex) Then
 				CellWriter.ReadRecord(rowIndex, km.NumVars, km.Vt, values, skipRow)
@@ -85,7 +85,7 @@ Partial Module ReportWriter3
 			End If
 		Next rowIndex
 		km.LPP.obscount = km.N
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		' With fewer than 3 usable records, FormError is set and no group stats are computed.
 		If km.N < 3 Then
 			km.FormError = StringTable.GetString(843432)
@@ -108,7 +108,7 @@ Partial Module ReportWriter3
 		km.NumGroups = km.LPP.NumGroups
 		ReDim km.Wg(km.NumGroups)
 		ComputeGroupStats(km, rows, panel)
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 	End Sub
 	
     Sub AddSurvivalRecord(ByVal groupValue As Object, ByVal startTime As Double, ByVal endTime As Double, ByVal count As Double, ByVal censor As Integer, ByRef capacity As Integer, ByRef km As ChartTypes.KMType, ByRef rows As ChartTypes.KMRowType())

@@ -275,7 +275,7 @@ Partial Module ReportWriter3
             End With
         Next I
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ' At least two event times are needed to smooth.
         If ZN > 1 Then
@@ -307,7 +307,7 @@ Partial Module ReportWriter3
             For K = 1 To N
 
                 If K Mod 50 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
 
                 ' Calculate the estimator for the current time value

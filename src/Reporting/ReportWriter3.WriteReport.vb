@@ -146,7 +146,7 @@ Partial Module ReportWriter3
                             If headerShown = 0 Then
                                 he.TitleRuler = rulers(5)
                                 ReportPrinter.WriteTitleBlock(he)
-                                ProgressReporter.DoEvents2()
+                                ProgressReporter.DoEvents()
                                 ReportPrinter.ApplyTabStops(rulers(1), he)
                                 ReportPrinter.ApplyFormatting(he, 1, 1)
                                 If km.NumGroups = 1 Then
@@ -321,7 +321,7 @@ Partial Module ReportWriter3
                         If headerShown = 0 Then
                             he.TitleRuler = rulers(5)
                             ReportPrinter.WriteTitleBlock(he)
-                            ProgressReporter.DoEvents2()
+                            ProgressReporter.DoEvents()
                             ReportPrinter.ApplyTabStops(rulers(1), he)
                             ReportPrinter.ApplyFormatting(he, 1, 1)
                             ReportPrinter.WriteTitle2(StringTable.GetString(1085462), 0, he)
@@ -458,7 +458,7 @@ Partial Module ReportWriter3
                         If headerShown = 0 Then
                             he.TitleRuler = rulers(5)
                             ReportPrinter.WriteTitleBlock(he)
-                            ProgressReporter.DoEvents2()
+                            ProgressReporter.DoEvents()
                             ReportPrinter.ApplyTabStops(rulers(1), he)
                             ReportPrinter.ApplyFormatting(he, 1, 1)
                             ReportPrinter.WriteTitle2(StringTable.GetString(640141), 0, he)
@@ -588,7 +588,7 @@ Partial Module ReportWriter3
                             ' rulers(5).
                             he.TitleRuler = rulers(1)
                             ReportPrinter.WriteTitleBlock(he)
-                            ProgressReporter.DoEvents2()
+                            ProgressReporter.DoEvents()
                             ReportPrinter.ApplyFormatting(he, 1, 1)
                             ReportPrinter.WriteTitle2(StringTable.GetString(1085573), 0, he)
                             ReDim cells(8)
@@ -699,7 +699,7 @@ Partial Module ReportWriter3
                             If headerShown = 0 Then
                                 he.TitleRuler = rulers(5)
                                 ReportPrinter.WriteTitleBlock(he)
-                                ProgressReporter.DoEvents2()
+                                ProgressReporter.DoEvents()
                                 ReportPrinter.ApplyTabStops(rulers(1), he)
                                 ReportPrinter.ApplyFormatting(he, 1, 1)
                                 If km.NumGroups = 1 Then

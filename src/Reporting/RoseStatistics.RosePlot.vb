@@ -176,7 +176,7 @@ Partial Module RoseStatistics
         plot.Yfactor = (1 / yRange) * (plot.Meta.AxisLoc(2) - plot.Meta.AxisLoc(3))
 
         ReportSettings.PlotIndex = 0
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ' Draw the outer circle.
 

@@ -130,7 +130,7 @@ Module RowPredictor
 
          ' Yields to the UI every 50 variables so long loops keep the form responsive.
          If i Mod 50 = 0 Then
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
          End If
 
          varI = model.Mat.AX(diagRow, diagCol)
@@ -202,7 +202,7 @@ Module RowPredictor
 
          Next n
       Next i
-      ProgressReporter.DoEvents2()
+      ProgressReporter.DoEvents()
 
       ' Copy XX from Axx
       For i = 1 To model.MC
@@ -218,7 +218,7 @@ Module RowPredictor
       ' of squares when they are read as varN.
       For i = 1 To model.MC
          If i Mod 50 = 0 Then
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
          End If
 
          diagRow = model.IR(i, i)
@@ -270,7 +270,7 @@ Module RowPredictor
          Next n
          model.Mat.Axx(diagRow, diagCol) = 1.0#
       Next i
-      ProgressReporter.DoEvents2()
+      ProgressReporter.DoEvents()
 
    End Sub
    ''' <summary>
@@ -335,7 +335,7 @@ Module RowPredictor
          prevRow = model.A.Row(rowNum - 1)
 
          If rowNum Mod 500 = 0 Then
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             NoteWriter.AppendText(panel.RichTextBox_Notes, StringTable.GetString(570922) & curRow)
          End If
 
@@ -484,7 +484,7 @@ Module RowPredictor
             NoteWriter.AppendText(panel.RichTextBox_Notes, StringTable.GetString(935494) & BSD(1).BT.j)
          End If
          If BSD(1).BT.j Mod 100 = 0 Then
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
          End If
 
          ' Shuffle the row numbers and store the resampled rows in the BSD array.
@@ -503,7 +503,7 @@ Module RowPredictor
 
          If (BSD(1).BT.j Mod 100) = 0 Then
             NoteWriter.AppendText(panel.RichTextBox_Notes, StringTable.GetString(935494) & BSD(1).BT.j)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
          End If
       Next
       model.BT = BSD(1).BT.Clone
@@ -667,7 +667,7 @@ Module RowPredictor
    ''' and no heading rows.
    ''' </summary>
    Public Sub LayoutReportPage(ByRef tableId As Integer, ByRef style As Integer, ByRef he As ReportTypes.HeType, ByRef rulers() As ReportTypes.RulerType, ByRef labels() As String, ByRef model As BootSettings.MRType)
-      ProgressReporter.DoEvents2()
+      ProgressReporter.DoEvents()
       Select Case tableId
          Case 1
             he.TitleRuler = rulers(6).Clone

@@ -91,7 +91,7 @@ Namespace Reporting
                 ' Every 1000 rows, a progress note and DoEvents keep the form responsive.
                 If ItemIndex Mod 1000 = 0 Then
                     NoteWriter.AppendText(ReportPanel.RichTextBox_Notes, _labels(6) & ItemIndex)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
                 If FilterEngine.IsRowAllowed(ItemIndex) Then
                     CellWriter.ReadRecord(ItemIndex, _itemCount, Values, _rawValues, HasError)
@@ -145,7 +145,7 @@ Namespace Reporting
                     SortedValues(ItemIndex) = -1
                 End If
             Next
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ReDim RowMeans(_itemCount)
             For RowIndex = 1 To _itemCount
@@ -178,7 +178,7 @@ Namespace Reporting
             ReDim IndexVector04(MatchCount)
             ReDim WorkValues(0)
             ArraySorter.RankIndices(MatchCount, SortedValues, IndexVector04)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ReDim RowRanks(MatchCount)
             Setting23 = 0
@@ -187,7 +187,7 @@ Namespace Reporting
             Measure44 = -2
             For Setting22 = 1 To MatchCount
                 If Setting22 Mod 1000 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(ReportPanel.RichTextBox_Notes, StringTable.GetString(570922) & Setting22)
                 End If
                 ItemIndex = IndexVector04(Setting22)
@@ -231,7 +231,7 @@ Namespace Reporting
                     RankMatrix(RowIndex, 0) = 0
                 End If
             Next
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ReDim SortedValues(0)
             ReDim Vector13(0)

@@ -129,7 +129,7 @@ Partial Friend NotInheritable Class SampleStatistics
                CovarianceMatrix(RowIndex, ColumnIndex) = CovarianceMatrix(RowIndex, ColumnIndex) / DeterminantMinusOne
             Next
         Next
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         For RowIndex = 1 To _itemCount
             ' Only the lower triangle is read and mirrored, so the upper triangle of
@@ -147,7 +147,7 @@ Partial Friend NotInheritable Class SampleStatistics
         ReportTable.TitleRuler = Rulers(6)
 
         'Refresh
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         'Bold font for main title
         ReportPrinter.WriteTitleBlock(ReportTable)

@@ -3,7 +3,7 @@ Partial Friend NotInheritable Class SampleStatistics
 
     Private Sub WriteMainHeader()
         ReportTable.TitleRuler = Rulers(6)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ReportPrinter.WriteTitleBlock(ReportTable)
         ReportPrinter.ApplyTabStops(Rulers(1), ReportTable)
         ReportPrinter.ApplyFormatting(ReportTable, 1, 1)
@@ -76,7 +76,7 @@ Partial Friend NotInheritable Class SampleStatistics
 
     Private Sub WriteSummaryHeader()
         ReportTable.TitleRuler = Rulers(6)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ReportPrinter.WriteTitleBlock(ReportTable)
         ReportPrinter.ApplyTabStops(Rulers(1), ReportTable)
         ReportPrinter.ApplyFormatting(ReportTable, 1, 1)
@@ -121,7 +121,7 @@ Partial Friend NotInheritable Class SampleStatistics
 
     Private Sub WriteFooter()
         ReportTable.TitleRuler = Rulers(6)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ReportPrinter.WriteTitleBlock(ReportTable)
         ReportPrinter.ApplyTabStops(Rulers(1), ReportTable)
         ReportPrinter.ApplyFormatting(ReportTable, 1, 1)

@@ -96,7 +96,7 @@ Partial Friend NotInheritable Class SampleStatistics
 
 	Private Sub WriteReportHeaders()
 		ReportTable.TitleRuler = Rulers(6)
-		ProgressReporter.DoEvents2
+		ProgressReporter.DoEvents
 		ReportPrinter.WriteTitleBlock(ReportTable)
 		ReportPrinter.ApplyTabStops(Rulers(1), ReportTable)
 		ReportPrinter.ApplyFormatting(ReportTable, 1, 1)
@@ -169,7 +169,7 @@ Partial Friend NotInheritable Class SampleStatistics
 	Private Sub ComputeDistributionStats()
 		' RowIndex must already point at the row being tested.
 		SampleSize = CountMatrix(RowIndex, 0)
-		ProgressReporter.DoEvents2
+		ProgressReporter.DoEvents
 		' Eight or more cases keep the divisors (n-1), (n-2) and (n-3) nonzero, and a spread above
 		' Tolerance keeps the moment ratios finite; otherwise the else branch reports probability
 		' 1.

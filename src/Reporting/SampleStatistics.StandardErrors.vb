@@ -16,7 +16,7 @@ Partial Friend NotInheritable Class SampleStatistics
 
                 With ReportPanel
                     NoteWriter.AppendText(.RichTextBox_Notes, _labels(6) & ItemIndex)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End With
             End If ' mod 1000
 
@@ -40,7 +40,7 @@ Partial Friend NotInheritable Class SampleStatistics
                 Next RowIndex
             End If
         Next ItemIndex
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         For RowIndex = 1 To _itemCount
             ' With a count of 0 or 1, Vector10 keeps the raw sum of squares. Example: deviations
             ' -1 and 1 with a count of 2 give Sqrt(2/1), about 1.414. Vector11 and Vector12 remain
@@ -177,7 +177,7 @@ Partial Friend NotInheritable Class SampleStatistics
             If Setting15 Mod 1000 = 0 Then
                 With ReportPanel
                     NoteWriter.AppendText(.RichTextBox_Notes, _labels(9) & Setting15)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End With
             End If ' mod 1000
 
@@ -219,7 +219,7 @@ Partial Friend NotInheritable Class SampleStatistics
 
         Next Setting15
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         FileClose(_fileNumber)
         ' This receives the number of rows accumulated in this pass.
         ReportedDeterminant = Measure41

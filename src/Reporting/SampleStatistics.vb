@@ -277,27 +277,27 @@ Partial Friend NotInheritable Class SampleStatistics
         Setting34 = Records(6).ParagraphValues(0) ' the only time set
         '
         ReportPrinter.ResetDocument(ReportTable)
-        ' DoEvents2 runs between steps, so the form can repaint while the long steps run. The
+        ' DoEvents runs between steps, so the form can repaint while the long steps run. The
         ' steps stay in this order because each one prepares the state the next one uses.
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         InitializeRulers()
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         SetTitleLines()
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         BuildSampleStatistics()
         ' ErrorMessage is checked only after BuildSampleStatistics. Len of an unset string is 0,
         ' so a run that never set a message goes on.
         If Len(ErrorMessage) > 0 Then GoTo L3
         ComputeStandardErrors()
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         AllocateWorkspace()
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         PrepareMatrix()
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         RunProcessingSteps()
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         LoadDataFile()
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         '
         ReportPrinter.ReserveSectionSlots(HasOutput, LayoutId, SectionLists, _labels)
         ReportPanel.WriteProcSettingsReport(1, ReportTable)

@@ -25,7 +25,7 @@ Namespace Reporting
             'RULER
             HeData.TitleRuler = _rulers(1)
             Call ReportPrinter.WriteTitleBlock(HeData)
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
             Call ReportPrinter.ApplyTabStops(_rulers(7), HeData)
             Call ReportPrinter.ApplyFormatting(HeData, 1, 1)
             ' Only modes 145, 415 and 416 write a subtitle. Any other Mode leaves this line out.

@@ -52,7 +52,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         For _pointIndex = 1 To PageIndex
             ' Every tenth row, the loop yields to the UI and writes a progress note.
             If (_pointIndex Mod 10 = 0) Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(ActivePanel.RichTextBox_Notes, StringTable.GetString(570922) & _pointIndex)
             End If
 
@@ -160,7 +160,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         ' This pass needs the group means computed above.
         For _pointIndex = 1 To _rowCount
             If (_pointIndex Mod 10 = 0) Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(ActivePanel.RichTextBox_Notes, StringTable.GetString(570922) & _pointIndex)
             End If
             If Buckets(_pointIndex).GroupCode = 1 Then
@@ -239,9 +239,9 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
             XBar = XBar / MinCount
             NXBar = NXBar / MaxCount
             HypothesisTests.ComputeRankMoments(MinCount, ForecastValues, XBar, ShapiroResult.MaxMoments, Temp, Attrib, ActivePanel)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             HypothesisTests.ComputeRankMoments(MaxCount, ResidualValues, NXBar, KolmogorovResult.MaxMoments, NotTemp, NotAttrib, ActivePanel)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             NonparametricTests.Release(MinCount, Temp, Attrib, ShapiroResult)
             NonparametricTests.Release(MaxCount, NotTemp, NotAttrib, KolmogorovResult)
             Call ArraySorter.Sort(MinCount, ForecastValues)
@@ -272,7 +272,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         BinCount = 0
         For _pointIndex = 1 To _rowCount
             If (_pointIndex Mod 10 = 0) Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(ActivePanel.RichTextBox_Notes, StringTable.GetString(570922) & _pointIndex)
             End If
             If Buckets(_pointIndex).GroupCode = 1 Then

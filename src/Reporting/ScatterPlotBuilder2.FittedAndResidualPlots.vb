@@ -156,7 +156,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
             End With
         Next _pointIndex
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         If SeriesIndex > 0 Then
             ' NumRows is cut to the rows actually filled, so skipped data rows and unused slots
             ' are not plotted.

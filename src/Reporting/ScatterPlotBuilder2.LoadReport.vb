@@ -256,16 +256,16 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
             StartColumn = 0
 
             ReportPrinter.ResetDocument(_reportTable)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             InitializeRulers()
             SetPlotTitles()
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             RunAnalysis()
             ' A non-empty ReportHeader at this point stops before the fit and is shown as a
             ' message.
             If Len(ReportHeader) > 0 Then GoTo ShowMessage
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             NoteWriter.AppendText(_panel.RichTextBox_Notes, Labels2(53))
 
             ReDim Weights(CensorSettings.Nx1)
@@ -276,7 +276,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
             WeibullEstimator.FitCensoredRegression(CensorSettings, Matrix, Predictions, Residuals, Samples, Entries)
 
             RenderSections()
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ReportPrinter.ReserveSectionSlots(0, StartRow, Sections, Labels2)
             _panel.WriteProcSettingsReport(1, _reportTable)

@@ -123,7 +123,7 @@ Namespace Reporting
 				Next LastIndex 'stress
 			Next RowIndex 'percentile
 
-			Call ProgressReporter.DoEvents2()
+			Call ProgressReporter.DoEvents()
 
 			If _pointIndex > 0 Then
 				NS.NumRows = _pointIndex

@@ -51,7 +51,7 @@ Namespace Reporting
             For _pointIndex = 1 To Mode
                 ' Every 50 rows, pending UI events are processed and the progress is noted.
                 If _pointIndex Mod 50 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(920181) & CStr(_pointIndex))
                 End If
 
@@ -263,7 +263,7 @@ Namespace Reporting
                 End If
             Next
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ' Both checks exit before the arrays are trimmed, so the arrays keep their full Mode
             ' size when there are too few rows.

@@ -11,7 +11,7 @@ Namespace Reporting
             ReportSettings.PageLayout.PageBreakFlag = 0
             NoteWriter.AppendText(_panel.RichTextBox_Notes, Labels2(33))
             Density2 = CInt(Plots(66).Items(0))
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ' Sections always print in this fixed order, whatever order they were selected in.
             ' Graphs come after all text sections.
@@ -211,7 +211,7 @@ Namespace Reporting
                 End With
             Next
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' NumRows is cut to the rows actually filled, and nothing is written when no rows were
             ' filled.
             If SeriesIndex > 0 Then

@@ -30,7 +30,7 @@ Module ScatterPlotReport2
 			plots(1).Axis(0).Ref.DecimalsIn = plotMake.VdecimalValue
 			plots(1).Axis(1).Ref.DecimalsIn = plots(1).Axis(0).Ref.DecimalsIn
 		End If
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		stage = 1
 		PlotBuilder.SetupPlot(stage, plots, plotIn, variables, axisSettings)
 		plots(1).Axis(0).Ref.Type = 1
@@ -61,7 +61,7 @@ Module ScatterPlotReport2
 			End With
 		Next
 
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		plots(1).PD.N = plotMake.NumRows 'set number of points
 		If plots(1).PD.NumGroups = 0 Then plots(1).PD.NumGroups = 1
 		' Sym is used from index 1 to NumGroups, matching points(i).Probe in DrawStudyPoints.
@@ -75,7 +75,7 @@ Module ScatterPlotReport2
 			AxisDrawer.AssignGroupSymbol(plots(1))
 		Next
 
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		AxisDrawer.LoadSymbols(plots(1), Sym)
 		plots(1).Axis(0).Ref.Type = 0
 		If plots(1).Axis(3).Ref.Type = 0 Then
@@ -204,7 +204,7 @@ Module ScatterPlotReport2
 			End If
 		Next i
 
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		Array.Clear(Segments, 0, Segments.Length)
 		Array.Clear(SegmentsV, 0, SegmentsV.Length)
 		Array.Clear(SegmentsII, 0, SegmentsII.Length)

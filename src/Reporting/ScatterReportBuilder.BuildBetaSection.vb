@@ -54,7 +54,7 @@ Partial Friend NotInheritable Class ScatterReportBuilder
          End If
       Next BetaIndex
       ReportPrinter.WriteBlankLine(HeadingSection)
-      ProgressReporter.DoEvents2()
+      ProgressReporter.DoEvents()
       If HasBetaPanel <> 0 Then
          ' This table gets its own header, so the flag from the beta table must not carry over.
          RulerPending = 0

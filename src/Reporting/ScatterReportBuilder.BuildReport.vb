@@ -303,7 +303,7 @@ Namespace Reporting
                 End With
             Next
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ' There must be more rows than entries. For example, 5 entries need at least 6 rows.
             If ChartDataSource.NumColsAlphas <= ChartDataSource.AlphaLDANum Then
@@ -322,7 +322,7 @@ Namespace Reporting
             ' MaxRowIndex 1 whose last value type is missing is kept under the negated row number.
             ' Every other row is dropped.
             For SectionIndex = 1 To ChartDataSource.NumColsAlphas
-                If SectionIndex Mod 100 = 0 Then ProgressReporter.DoEvents2()
+                If SectionIndex Mod 100 = 0 Then ProgressReporter.DoEvents()
                 If FilterEngine.IsRowAllowed(SectionIndex) Then
                     Call CellWriter.ReadRecord(SectionIndex, ChartDataSource.AlphaLDANum, ValueTypes, CellValues, MaxRowIndex)
                     If MaxRowIndex = 0 Then
@@ -359,7 +359,7 @@ Namespace Reporting
                     End If
                 End If
             Next
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ' The number of kept rows must also exceed the number of entries.
             If LineIndex <= ChartDataSource.AlphaLDANum Then
@@ -456,7 +456,7 @@ Namespace Reporting
                     End With
                 End If
             Next
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             Call ReportPrinter.ResetDocument(HeadingSection)
 
@@ -482,7 +482,7 @@ Namespace Reporting
             ' Predictions are made for every kept row, including rows whose last value was
             ' missing.
             For SectionIndex = 1 To ChartDataSource.NumColsAlphas
-                If SectionIndex Mod 100 = 0 Then ProgressReporter.DoEvents2()
+                If SectionIndex Mod 100 = 0 Then ProgressReporter.DoEvents()
                 Call ParameterOptimizer.PredictRow(1, SectionIndex, ChartDataSource, ValueMatrix, ObservedValues(SectionIndex), ExpectedValues(SectionIndex))
             Next
 
@@ -628,7 +628,7 @@ Namespace Reporting
 
             Call ComputeStatistics()
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             Call ReportPrinter.ReserveSectionSlots(FirstColumn, RulerMarks, Sections, RowHeadings)
             Call Panel.WriteProcSettingsReport(1, HeadingSection)
 

@@ -41,7 +41,7 @@ Partial Friend NotInheritable Class ScatterReportBuilder
 
             If RulerPending = 0 Then
                 ReportSettings.PageLayout.OutputWidth = 20
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 HeadingSection.TitleRuler = Rulers(1)
 
@@ -96,7 +96,7 @@ Partial Friend NotInheritable Class ScatterReportBuilder
             'Print section title if not already printed
             If RulerPending = 0 Then
                 ReportSettings.PageLayout.OutputWidth = 20
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 HeadingSection.TitleRuler = Rulers(1)
 
@@ -139,7 +139,7 @@ Partial Friend NotInheritable Class ScatterReportBuilder
         For SectionIndex = 1 To ChartDataSource.PointCount
             'Show progress
 
-            If (SectionIndex Mod 100) = 0 Then ProgressReporter.DoEvents2()
+            If (SectionIndex Mod 100) = 0 Then ProgressReporter.DoEvents()
 
             ParameterOptimizer.SredbldXs6elm(1, SectionIndex, ChartDataSource, ValueMatrix, UpperLimit, LowerLimit)
 

@@ -44,7 +44,7 @@ Partial Friend NotInheritable Class ScatterReportBuilder
                 ' The width grows with the number of points; for example, 5 points gives 12 + 5 =
                 ' 17.
                 ReportSettings.PageLayout.OutputWidth = 12 + ChartDataSource.PointCount
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
 
                 HeadingSection.TitleRuler = Rulers(1)
 

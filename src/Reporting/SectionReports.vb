@@ -322,7 +322,7 @@ Module SectionReports
             ' terms are analysed and flagged.
             If repeatedCount > 1 Then
                NoteWriter.AppendText(panel.RichTextBox_Notes, StringTable.GetString(907340) & terms(term, 0))
-               ProgressReporter.DoEvents2()
+               ProgressReporter.DoEvents()
                records(term).HasRepeated = 1
                records(term).Label = terms(term, 0)
 

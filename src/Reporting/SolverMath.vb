@@ -100,7 +100,7 @@ Module SolverMath
         With header
             .TitleRuler = CType(titleRuler.Clone(), ReportTypes.RulerType)
         End With
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ReportPrinter.WriteTitleBlock(header)
         ReportPrinter.ApplyTabStops(bodyRuler, header)
         ReportPrinter.ApplyFormatting(header, 1, 1)
@@ -127,7 +127,7 @@ Module SolverMath
         Try
             model.Comment = StringTable.GetString(996431)
             NoteWriter.AppendText(panel.RichTextBox_Notes, model.Comment & StringTable.GetString(996518))
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             cellCount = rowCount * colCount
             tolerance = 0.001
             nodeCount = colCount + rowCount
@@ -218,7 +218,7 @@ Module SolverMath
             model.Counts(rowCount + colCount + 2) = MathHelper.RoundNearest(matchedFraction * colCount)
 
             NoteWriter.AppendText(panel.RichTextBox_Notes, model.Comment & StringTable.GetString(996561))
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             SolveNetwork(model, panel)
             failed = False
         Catch ex As Exception
@@ -408,7 +408,7 @@ Module SolverMath
         Dim augFlag, arcFlow, tailNode, headNode, adjNode, flowValue, capValue, removedArc, minPassNodes, arcCost, scanThreshold As Integer
 
         NoteWriter.AppendText(panel.RichTextBox_Notes, model.Comment)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ' Setup runs only when Cycles is 0. It tightens capacities, builds a starting flow and
         ' starting prices, and indexes the arcs at zero reduced cost. With Cycles nonzero, the
         ' arrays are taken as they stand.
@@ -416,7 +416,7 @@ Module SolverMath
             For node = 1 To model.Level
                 If node Mod 100 = 0 Then
                     NoteWriter.AppendText(panel.RichTextBox_Notes, model.Comment & StringTable.GetString(996721) & node)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
                 ' Counts(node) rises by each unit of flow added on an arc leaving the node and
                 ' falls by each unit added on an arc entering it. Ranges starts at Counts and
@@ -468,14 +468,14 @@ SkipNode:
             ' single-node price sweeps below.
             If model.Steps = 1 Then
                 NoteWriter.AppendText(panel.RichTextBox_Notes, model.Comment & StringTable.GetString(996758))
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 model.Bins = 0
                 RefineBalancedFlow(model, panel)
             Else
                 For arc = 1 To model.Rows
                     If arc Mod 10000 = 0 Then
                         NoteWriter.AppendText(panel.RichTextBox_Notes, model.Comment & StringTable.GetString(996811) & arc)
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                     End If
                     model.Pattern(arc) = 0
                     ' Arcs at zero or negative reduced cost add their capacity to Ranges(tail) and
@@ -508,7 +508,7 @@ SkipNode:
                     For node = 1 To model.Level
                         If node Mod 100 = 0 Then
                             NoteWriter.AppendText(panel.RichTextBox_Notes, model.Comment & StringTable.GetString(996846) & sweep & StringTable.GetString(996857) & node)
-                            ProgressReporter.DoEvents2()
+                            ProgressReporter.DoEvents()
                         End If
                         ' Only unbalanced nodes move their price. With Ranges(node) <= 0 the move
                         ' lowers outgoing reduced costs and raises incoming ones. With Signs(node)
@@ -686,7 +686,7 @@ SkipNode:
             For k = 1 To model.Level
                 If k Mod 100 = 0 Then
                     NoteWriter.AppendText(panel.RichTextBox_Notes, model.Comment & StringTable.GetString(996894) & k)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
                 model.Bounds(k) = 0
                 model.Totals(k) = 0
@@ -697,7 +697,7 @@ SkipNode:
             For k = 1 To model.Rows
                 If k Mod 10000 = 0 Then
                     NoteWriter.AppendText(panel.RichTextBox_Notes, model.Comment & StringTable.GetString(996949) & k)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
                 model.Margins(k) = -1
                 model.Indexes(k) = -1
@@ -742,7 +742,7 @@ SkipNode:
         passEnd = model.Level
         model.Comment = StringTable.GetString(997002)
         NoteWriter.AppendText(panel.RichTextBox_Notes, model.Comment)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
 MainLoop:
         Do
@@ -781,11 +781,11 @@ MainLoop:
                 If model.BatchSize < 10000 Then
                     If model.BatchSize Mod 100 = 0 Then
                         NoteWriter.AppendText(panel.RichTextBox_Notes, model.Comment & StringTable.GetString(997107) & model.BatchSize)
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                     End If
                 ElseIf model.BatchSize Mod 10 = 0 Then
                     NoteWriter.AppendText(panel.RichTextBox_Notes, model.Comment & StringTable.GetString(997107) & model.BatchSize)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
                 nodesThisPass += 1
 
@@ -1561,7 +1561,7 @@ Infeasible:
         firstPass = 1
         model.Comment = model.Comment & StringTable.GetString(997130)
         NoteWriter.AppendText(panel.RichTextBox_Notes, model.Comment)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         maxCost = -model.Columns
         minCost = model.Columns
         ' Every negative-cost arc starts full and every other arc empty, while the cost range is
@@ -1569,7 +1569,7 @@ Infeasible:
         For arc = 1 To model.Rows
             If arc Mod 10000 = 0 Then
                 NoteWriter.AppendText(panel.RichTextBox_Notes, model.Comment & StringTable.GetString(997179) & arc)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
             tailNode = model.ArmSizes(arc)
             headNode = model.GroupIndexes(arc)
@@ -1621,7 +1621,7 @@ Infeasible:
             For k = 1 To activeCount
                 If k Mod 100 = 0 Then
                     NoteWriter.AppendText(panel.RichTextBox_Notes, model.Comment & StringTable.GetString(997188) & k)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
                 node = model.Ends(k)
                 model.Bins += 1
@@ -1687,7 +1687,7 @@ ScanLoop:
                     model.Offset += 1
                     If model.Offset Mod 100 = 0 Then
                         NoteWriter.AppendText(panel.RichTextBox_Notes, model.Comment & StringTable.GetString(997199) & model.Offset)
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                     End If
                     currentLabel = model.Lengths(current)
                     bestArc = model.Variances(current)
@@ -1861,7 +1861,7 @@ Advance:
                         model.Starts(current) = bestArc
                         model.Masks(current) = -1
                         If model.Counts(current) > 0 Then GoTo Augment
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         GoTo ScanLoop
                     End If
                     ' Otherwise this node is repriced and dropped from the path, and the search

@@ -113,7 +113,7 @@ Friend NotInheritable Partial Class SpectrumReport
             ReportTitle = ReportTitle & StringTable.GetString(907898)
         End If
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         PrefixCode = SpecParser.ReadFirstValue(0, _items(74).ParagraphValues(0))
 
@@ -125,7 +125,7 @@ Friend NotInheritable Partial Class SpectrumReport
 
         CombinedCode = PrefixCode + InfixCode + SecondCode + SuffixCode
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ' Labels gets slots 0 to ValueCount. Only slot 1 is filled here.
         ReDim Labels(ValueCount)
@@ -170,7 +170,7 @@ Friend NotInheritable Partial Class SpectrumReport
 
         ApplyTitleBlock()
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         PrepareSeries()
 
@@ -178,7 +178,7 @@ Friend NotInheritable Partial Class SpectrumReport
         ' checked right after each of them.
         If Len(_errorMessage) > 0 Then GoTo L1
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ' With fewer than 5 outputs, for example 4, trend statistics are skipped and the run stops
         ' with a message.
@@ -191,62 +191,62 @@ Friend NotInheritable Partial Class SpectrumReport
                 ComputeTrendStatistics()
         End Select
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         RemoveTrend()
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         RunDifferencingPasses()
 
         If Len(_errorMessage) > 0 Then GoTo L1
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         InitializeAndSolve()
 
         If Len(_errorMessage) > 0 Then GoTo L1
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         If OptionFlagH = 1 Then PrintResultTable()
 
         PrintSummary()
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         PrintDetailTable()
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         If OptionFlagG = 1 Then BuildMatrix()
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         FitCurve()
 
         If Len(_errorMessage) > 0 Then GoTo L1
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ComputeAutocorrelation()
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ApplyRowFormatting()
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         If OptionFlagF <> 0 Then PrintComparison()
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         If OptionFlagE <> 0 Then
             BuildFirstPlot()
             If Len(_errorMessage) > 0 Then GoTo L1
         End If
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ' The first title is written even when the first plot is turned off.
         WriteFirstTitle()
@@ -256,14 +256,14 @@ Friend NotInheritable Partial Class SpectrumReport
         If OptionFlagC <> 0 Then
             BuildSecondPlot()
             If Len(_errorMessage) > 0 Then GoTo L1
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             WriteSecondTitle()
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         End If
 
         If OptionFlagB <> 0 Then PrintSectionTable()
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ' Section slots are reserved only after all optional tables and plots have been written.
         ReportPrinter.ReserveSectionSlots(CombinedCode, ResultCode, _sections, _labels)

@@ -28,7 +28,7 @@ Partial Friend NotInheritable Class SpectrumReport
                     _conductanceValues(_pointIndex) = _conductanceValues(_pointIndex) + _anchorValue
             End Select
             Call ArimaLikelihood.EvaluateSumOfSquares(_trialValues, _extendedSeries, _backwardSeries, _capacitanceValues, _admittanceValues, _filterCoefficientsB, _conductanceValues, _groupCount, _maxIterations, _sampleCount, _columnCount, _iterationLimit, _fixedCount, _midCount, _lowCount, _highCount, _lambda)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' The nudged value is put back before the next parameter, so each row reflects a
             ' change to one parameter only.
             Select Case _segmentIndex

@@ -61,7 +61,7 @@ Partial Friend NotInheritable Class SpectrumReport
             _indexes(_pointIndex) = i
         Next i
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ' Gaps are filled left to right, so a filled gap becomes the previous value for the next
         ' gap.
@@ -153,7 +153,7 @@ Partial Friend NotInheritable Class SpectrumReport
             End If
         Next _pointIndex
         _outputCount = FactorTotal
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ' Fewer than 5 usable points sets the message and leaves SmoothedValues unbuilt.
         If _outputCount < 5 Then
             _errorMessage = StringTable.GetString(822747)
@@ -195,7 +195,7 @@ Partial Friend NotInheritable Class SpectrumReport
 
                 For ColumnIndex = 1 To _maxLength
                     LagSum = 0
-                    If ColumnIndex Mod 5 = 0 Then ProgressReporter.DoEvents2()
+                    If ColumnIndex Mod 5 = 0 Then ProgressReporter.DoEvents()
                     For _pointIndex = 1 To FactorTotal - ColumnIndex
                         LagSum = LagSum + (_residuals(_pointIndex) - _meanResidual) * (_residuals(_pointIndex + ColumnIndex) - _meanResidual)
                     Next _pointIndex
@@ -207,7 +207,7 @@ Partial Friend NotInheritable Class SpectrumReport
                 ' 20·22·0.25/19 ≈ 5.79.
                 Weight = SampleCount * (SampleCount + 2)
                 For ColumnIndex = 1 To _maxLength
-                    If ColumnIndex Mod 5 = 0 Then ProgressReporter.DoEvents2()
+                    If ColumnIndex Mod 5 = 0 Then ProgressReporter.DoEvents()
                     Coefficient = Correlations(ColumnIndex) * Weight * Correlations(ColumnIndex) / (SampleCount - ColumnIndex)
                     ' Adds the term to every later lag, so PartialSums(h) is the statistic summed
                     ' over lags 1 to h.

@@ -42,7 +42,7 @@ Partial Friend NotInheritable Class SpectrumReport
             CurrentPage = _codeIndex + _maxIterations
             _extendedSeries(CurrentPage) = SmoothedValues(_codeIndex)
         Next
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         SectionStartPage = _fixedCount + _lowCount + _midCount + _highCount
         ReDim _positions(SectionStartPage)
         ReDim _columnHeaders(SectionStartPage)
@@ -54,25 +54,25 @@ Partial Friend NotInheritable Class SpectrumReport
             _positions(_heightIndex) = 1000 + CurrentPage
             _columnHeaders(_heightIndex) = StringTable.GetString(908282) & CurrentPage & StringTable.GetString(36888)
         Next
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         For CurrentPage = 1 To _lowCount
             _heightIndex = _heightIndex + 1
             _positions(_heightIndex) = 2000 + CurrentPage
             _columnHeaders(_heightIndex) = StringTable.GetString(908289) & CurrentPage & StringTable.GetString(36888)
         Next
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         For CurrentPage = 1 To _midCount
             _heightIndex = _heightIndex + 1
             _positions(_heightIndex) = 3000 + CurrentPage
             _columnHeaders(_heightIndex) = StringTable.GetString(908298) & CurrentPage & StringTable.GetString(36888)
         Next
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         For CurrentPage = 1 To _highCount
             _heightIndex = _heightIndex + 1
             _positions(_heightIndex) = 4000 + CurrentPage
             _columnHeaders(_heightIndex) = StringTable.GetString(908305) & CurrentPage & StringTable.GetString(36888)
         Next
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         _iterationCount = 0
         _anchorValue = 0.01
 
@@ -94,7 +94,7 @@ Partial Friend NotInheritable Class SpectrumReport
 
         ReDim _trialValues(_columnCount)
         _tagText = ""
-100:    ProgressReporter.DoEvents2()
+100:    ProgressReporter.DoEvents()
         BuildInfluenceMatrix()
         If Len(_errorMessage) > 0 Then Exit Sub
 
@@ -140,7 +140,7 @@ Partial Friend NotInheritable Class SpectrumReport
         ' _stepSize above is the residual variance, the sum of squares divided by observations
         ' minus the number of terms. _outputCount must exceed that total.
         MatrixPrinter.InvertMatrixInPlace(_correlation, SectionStartPage, _gainOffset, _gainFactor)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ReDim _standardError(SectionStartPage)
         For CurrentPage = 1 To SectionStartPage
@@ -193,7 +193,7 @@ Partial Friend NotInheritable Class SpectrumReport
             Exit Sub
         End If
         ReDim _offsets(SectionStartPage)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         For CurrentPage = 1 To SectionStartPage
             For ColumnIndex = 1 To SectionStartPage

@@ -28,7 +28,7 @@ Partial Friend NotInheritable Class SpectrumReport
 		ReDim _backwardSeries(_columnCount)
 		_maxIterations = _iterationLimit + 1
 		For _codeIndex = 1 To _sampleCount
-			If (_codeIndex Mod 100 = 0) Then ProgressReporter.DoEvents2()
+			If (_codeIndex Mod 100 = 0) Then ProgressReporter.DoEvents()
 			' Data starts after _maxIterations slots, so every lag up to _iterationLimit has a
 			' valid index; earlier slots stay zero.
 			CurrentPage = _codeIndex + _maxIterations
@@ -66,7 +66,7 @@ Partial Friend NotInheritable Class SpectrumReport
 				If _lagIndex <= _sampleCount + _maxIterations Then _fitted(_codeIndex) += -_denominatorCoefficients(ColumnIndex) * _forwardFilter(_lagIndex)
 			Next
 		Next
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		' Adds back the line or mean taken off in RemoveTrend, giving forecasts on the series' own
 		' scale.
 		If FlagSideA = 1 Then
@@ -88,7 +88,7 @@ Partial Friend NotInheritable Class SpectrumReport
 			_splineValues(CurrentPage) = _splineValues(CurrentPage - 1)
 			If CurrentPage > 1 Then _splineValues(CurrentPage) += _stepSize * _highValues(CurrentPage - 1) * _highValues(CurrentPage - 1)
 		Next
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		For CurrentPage = 1 To lagCount
 			_splineValues(CurrentPage) = System.Math.Sqrt(_splineValues(CurrentPage))
 		Next
@@ -122,7 +122,7 @@ Partial Friend NotInheritable Class SpectrumReport
 				_meanResidual += _residuals(_codeIndex)
 			End If
 		Next
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		' Guards the division when no residual was collected.
 		If FactorTotal > 0 Then _meanResidual /= FactorTotal
 		_isFitted = 1
@@ -142,7 +142,7 @@ Partial Friend NotInheritable Class SpectrumReport
 			_biasThird += _rateFourth
 			_biasSecond += _biasFirst
 		Next
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		_meanValue = _biasSecond / _outputCount
 		_biasThird /= _outputCount
 		_rateThird = 0
@@ -180,7 +180,7 @@ Partial Friend NotInheritable Class SpectrumReport
 			DifferenceSeries()
 			If Len(_errorMessage) > 0 Then Return
 		Next
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		_columnIndex = _groupCount
 		For _iterationIndex = 1 To RoundedH
 			DifferenceSeries()

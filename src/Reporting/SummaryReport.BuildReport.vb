@@ -148,7 +148,7 @@ Namespace Reporting
 
             Reserve = Dimension
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             Capacity = CInt(Bands(211).Matrix(0))
             ' A setting of 1 maps to 0; every other value, including 0, maps to 2.
@@ -166,7 +166,7 @@ Namespace Reporting
                 ValueRows(Cluster) = Factors(Budget).Var
                 _rowLabels(Cluster) = ColumnWriter.FormatFactor(Factors2(Cluster), Epoch, 0)
 
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 NoteWriter.AppendText(_panelForm.RichTextBox_Notes, _messageTexts(143))
 
@@ -175,13 +175,13 @@ Namespace Reporting
                 ' A non-empty Prefix after the scan ends the whole run and shows that message.
                 If Len(Prefix) > 0 Then GoTo TheEnd
 
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 ComputeCorrelationMatrix()
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 ValidateVariables()
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 ComputeComponentRegressions()
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 NoteWriter.AppendText(_panelForm.RichTextBox_Notes, _messageTexts(140))
                 ' These counters are reset for each factor, so the label lists printed at the end
@@ -192,7 +192,7 @@ Namespace Reporting
                 ' otherwise this factor adds nothing to the report.
                 If Partition = -1 And Version = 0 Then
                     ComputeResiduals()
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(_panelForm.RichTextBox_Notes, _messageTexts(140))
                     If Retries <> 0 Then PlotCoefficientTrace(44, 45, 210)
                     If Threads <> 0 Then PlotVarianceTrace(52, 53, 210)
@@ -204,7 +204,7 @@ Namespace Reporting
                         ' Flags and Residuals are sorted together before each plot that uses them.
                         ArraySorter.SortValues(Flags, Residuals)
                         PlotRenderer.CreateHistogram("", Bands(254).Matrix(0), CInt(Bands(255).Matrix(0)), Bands(254).Decimals, LabelIndex, Aliases, Flags, Residuals, SubtitleName, TitleName, _panelForm)
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                     End If
                     If Contrast <> 0 Then
                         ProbTitle = StringTable.GetString(567891) & _rowLabels(Marker)
@@ -215,11 +215,11 @@ Namespace Reporting
                     If Brightness <> 0 Then
                         ' This draws one scatter plot per factor from the second factor list.
                         For Delay = 1 To LastRow
-                            ProgressReporter.DoEvents2()
+                            ProgressReporter.DoEvents()
                             BuildScatterPlot(Delay, 5, 24, 25, 210)
                         Next Delay
                     End If
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
 
                     _tableFormat.Ptt.Title = _messageTexts(1)
                     _tableFormat.Ptt.Line1a = _messageTexts(21)
@@ -268,7 +268,7 @@ Namespace Reporting
                         ReportSettings.PageLayout.PageBreakFlag = -1
                         ReportPrinter.InsertPageBreakIfNeeded(_tableFormat)
                         ReportSettings.PageLayout.CurrentPage = 0
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                     End If
                 End If
             Next Budget

@@ -174,7 +174,7 @@ Partial Friend NotInheritable Class SummaryReport
 		_matrixPrinter.NumRows = LastRow
 		_matrixPrinter.NumColumns = LastRow
 		_matrixPrinter.MaxRows = ReportSettings.PageLayout.PageLimit
-		Call ProgressReporter.DoEvents2()
+		Call ProgressReporter.DoEvents()
 		_matrixPrinter.MaxColumns = 6
 		_matrixPrinter.LabelRuler = _rulers(3)
 		_matrixPrinter.DataRuler = _rulers(3)

@@ -168,7 +168,7 @@ Namespace Reporting
                     End With
                 Next Delay
             Next CurrentRow
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             If Order > 0 Then
                 ' Order always equals LastRow * LastRow here. It is zero only when LastRow < 1,
                 ' and then nothing is written.
@@ -230,7 +230,7 @@ Namespace Reporting
                 Next Delay
             Next CurrentRow
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             If Order > 0 Then
                 spInData.NumRows = Order
                 PlotWriter2.WritePlot(spInData, spInDataRows, Rotation, _variableNames, Bands(d).Values(0), _panelForm)

@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class SummaryReport
         _matrixPrinter.NumRows = LastRow
         _matrixPrinter.NumColumns = LastRow
         _matrixPrinter.MaxRows = ReportSettings.PageLayout.PageLimit
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ' With MaxColumns at 6, a wider matrix is split across several blocks; ColFormat is filled
         ' for exactly those six positions.
         _matrixPrinter.MaxColumns = 6
@@ -83,7 +83,7 @@ Partial Friend NotInheritable Class SummaryReport
         _matrixPrinter.NumRows = LastRow
         _matrixPrinter.NumColumns = 5
         _matrixPrinter.MaxRows = ReportSettings.PageLayout.PageLimit
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         _matrixPrinter.MaxColumns = 6
         _matrixPrinter.LabelRuler = _rulers(3)
         _matrixPrinter.DataRuler = _rulers(3)

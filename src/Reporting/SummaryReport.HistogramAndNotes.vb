@@ -14,7 +14,7 @@ Namespace Reporting
                 If Rank = 0 Then
                     _tableFormat.TitleRuler = _rulers(2)
                     ReportPrinter.WriteTitleBlock(_tableFormat)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     ReportPrinter.ApplyTabStops(_rulers(1), _tableFormat)
                     ReportPrinter.ApplyFormatting(_tableFormat, 1, 1)
                     ReportPrinter.WriteTitle2(_messageTexts(50), 0, _tableFormat)
@@ -141,7 +141,7 @@ Namespace Reporting
                 If Rank = 0 Then
                     _tableFormat.TitleRuler = _rulers(6)
                     ReportPrinter.WriteTitleBlock(_tableFormat)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     ReportPrinter.ApplyTabStops(_rulers(2), _tableFormat)
                     ReportPrinter.ApplyFormatting(_tableFormat, 1, 1)
                     ReportPrinter.WriteTitle2(_messageTexts(52), 0, _tableFormat)

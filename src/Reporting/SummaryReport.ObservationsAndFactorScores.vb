@@ -17,7 +17,7 @@ Namespace Reporting
                     '*************************************************************************
                     'set up the ruler and font for the titles of each set of plots
                     _tableFormat.TitleRuler = _rulers(7)
-                    Call ProgressReporter.DoEvents2()
+                    Call ProgressReporter.DoEvents()
                     Call ReportPrinter.WriteTitleBlock(_tableFormat)
                     Call ReportPrinter.ApplyTabStops(_rulers(1), _tableFormat)
                     Call ReportPrinter.ApplyFormatting(_tableFormat, 1, 1)
@@ -90,7 +90,7 @@ Namespace Reporting
                     'set up the ruler and font for the titles of each set of plots
                     _tableFormat.TitleRuler = _rulers(7)
                     Call ReportPrinter.WriteTitleBlock(_tableFormat)
-                    Call ProgressReporter.DoEvents2()
+                    Call ProgressReporter.DoEvents()
                     Call ReportPrinter.ApplyTabStops(_rulers(1), _tableFormat)
                     Call ReportPrinter.ApplyFormatting(_tableFormat, 1, 1)
                     Call ReportPrinter.WriteTitle2(_messageTexts(3) & Keyword, 0, _tableFormat)

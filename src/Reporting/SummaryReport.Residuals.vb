@@ -15,7 +15,7 @@ Partial Friend NotInheritable Class SummaryReport
         Flags = 0
         For CurrentRow = 1 To Bottom
             If CurrentRow Mod 30 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
             If CurrentRow Mod 1000 = 0 Then
                 NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(570922) & CurrentRow)
@@ -63,7 +63,7 @@ Partial Friend NotInheritable Class SummaryReport
                 End If
             End If
         Next
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
     End Sub
 
 #Region "DriftResults STARTS"
@@ -76,11 +76,11 @@ Partial Friend NotInheritable Class SummaryReport
         _tableFormat.FirstSectionTitle = 1
         For CurrentRow = 1 To Bottom
             If CurrentRow Mod 1000 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
             If Rank = 0 Then
                 _tableFormat.TitleRuler = _rulers(9)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 ReportPrinter.WriteTitleBlock(_tableFormat)
                 ReportPrinter.ApplyTabStops(_rulers(9), _tableFormat)
                 ReportPrinter.ApplyFormatting(_tableFormat, 1, 1)

@@ -35,7 +35,7 @@ Namespace Reporting
 
         For Top = 1 To Reserve
             If Top Mod 100 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(570922) & Top)
             End If
 
@@ -106,7 +106,7 @@ Namespace Reporting
             End If
         Next Top
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         Style = SampleSize
         ' Partition -1 means usable data was found. With no valid row or no positive total weight,
@@ -132,7 +132,7 @@ Namespace Reporting
                 Global.Reporting.MatrixPrinter.MapToBlockIndex(Segment, Segment, Line, Page)
                 ' Yields to the UI every 50 variables so long runs stay responsive.
                 If Segment Mod 50 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
 
                 Elevation = _designMatrix(Line, Page)
@@ -180,7 +180,7 @@ Namespace Reporting
                 Next Cycle
             Next Segment
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ReDim _frequencies(LastRow)
             ReDim _loadingMatrix(LastRow, LastRow)
@@ -192,7 +192,7 @@ Namespace Reporting
                 If _frequencies(Delay) < 0.0 Then _frequencies(Delay) = 0.0
             Next Delay
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
         End Sub
         Private Sub ValidateVariables()
@@ -250,7 +250,7 @@ Namespace Reporting
                 End If
             Next Delay
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             For Delay = 1 To Marker
                 Global.Reporting.MatrixPrinter.MapToBlockIndex(Delay, Delay, Anchor, Column)
@@ -263,11 +263,11 @@ Namespace Reporting
                 End If
             Next Delay
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             Global.Reporting.MatrixPrinter.MapToBlockIndexChecked(Marker, Marker, Start, Count)
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             Global.Reporting.MatrixPrinter.MapToBlockIndex(Marker, Marker, Row, Column)
 

@@ -55,7 +55,7 @@ Module SummaryStatistics
         For index = 1 To state.ColumnCount
             ' Every 1000 rows, the loop yields to the UI and appends a progress note.
             If (index Mod 1000) = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(panel.RichTextBox_Notes, StringTable.GetString(940896) & index)
             End If
 
@@ -164,7 +164,7 @@ Module SummaryStatistics
                     ' and 6.
                     For col = 2 To nTotal
                         If (col Mod 1000) = 0 Then
-                            ProgressReporter.DoEvents2()
+                            ProgressReporter.DoEvents()
                             NoteWriter.AppendText(panel.RichTextBox_Notes, StringTable.GetString(570922) & col)
                         End If
                         cumWeights(col) = weights(ranks(col)) + cumWeights(col - 1)
@@ -321,7 +321,7 @@ Module SummaryStatistics
         options.FilterVar.InternalType = FENBEFEN.Enums._InternalType.TextOrNumeric
         For caseIndex = 1 To state.ColumnCount
             If ((caseIndex Mod 1000) = 0) Or (caseIndex = state.ColumnCount) Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(panel.RichTextBox_Notes, StringTable.GetString(1310554) & caseIndex & StringTable.GetString(50054) & state.RowCount)
             End If
 
@@ -641,7 +641,7 @@ Module SummaryStatistics
         ReDim counts(0)
         For i As Integer = 1 To rowCount
             If i Mod 1000 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(panel.RichTextBox_Notes, "Working on Record #" & CStr(i))
             End If
             If Not FilterEngine.IsRowAllowed(i) OrElse Not ReadWeight(bp, i, weight) Then Continue For
@@ -750,7 +750,7 @@ Module SummaryStatistics
         ReDim rows(rowCount)
         ReDim counts(0)
         For i As Integer = 1 To rowCount
-            If i Mod 1000 = 0 Then ProgressReporter.DoEvents2()
+            If i Mod 1000 = 0 Then ProgressReporter.DoEvents()
             If Not FilterEngine.IsRowAllowed(i) OrElse Not ReadWeight(bp, i, weight) Then Continue For
             Dim cells(2 * n) As Object
             Dim key As String = ""

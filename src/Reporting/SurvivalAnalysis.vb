@@ -35,7 +35,7 @@ Namespace Reporting
             For I = 1 To MaxRow
                 If I Mod 50 = 0 Then
                     NoteWriter.AppendText(F.RichTextBox_Notes, StringTable.GetString(920181) & I)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
                 If FilterEngine.IsRowAllowed(I) Then
                     CellWriter.ReadRecord(I, Pw.NumVars, Pw.Vt, V, ErrorInRow)
@@ -153,7 +153,7 @@ PastLoop1:
                 R(N).Time = Pw.FlipCons - R(N).Time
             Next N
             Pw.LPP.obscount = Pw.N
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' With fewer than three valid rows the routine stops with an error. At that point R
             ' has not been trimmed, and labels, GOrder and group statistics do not exist yet.
             If Pw.N < 3 Then
@@ -182,7 +182,7 @@ PastLoop1:
             ' Wg must be sized before ComputeGroupStats fills it.
             ReDim Pw.Wg(Pw.NumGroups)
             ReportWriter3.ComputeGroupStats(Pw, R, F)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
         End Sub
 
@@ -314,7 +314,7 @@ PastLoop1:
                             If Row = 0 Then
                                 Heading.TitleRuler = Q(5)
                                 ReportPrinter.WriteTitleBlock(Heading)
-                                ProgressReporter.DoEvents2()
+                                ProgressReporter.DoEvents()
                                 ReportPrinter.ApplyTabStops(Q(1), Heading)
                                 ReportPrinter.ApplyFormatting(Heading, 1, 1)
                                 ReportPrinter.WriteTitle2(StringTable.GetString(1172805), 0, Heading)
@@ -483,7 +483,7 @@ PastLoop1:
                                 If Row = 0 Then
                                     Heading.TitleRuler = Q(5)
                                     ReportPrinter.WriteTitleBlock(Heading)
-                                    ProgressReporter.DoEvents2()
+                                    ProgressReporter.DoEvents()
                                     ReportPrinter.ApplyTabStops(Q(1), Heading)
                                     ReportPrinter.ApplyFormatting(Heading, 1, 1)
                                     ReportPrinter.WriteBlankLine(Heading)
@@ -759,7 +759,7 @@ PastLoop1:
                         If Row = 0 Then
                             Heading.TitleRuler = Q(5)
                             ReportPrinter.WriteTitleBlock(Heading)
-                            ProgressReporter.DoEvents2()
+                            ProgressReporter.DoEvents()
                             ReportPrinter.ApplyTabStops(Q(1), Heading)
                             ReportPrinter.ApplyFormatting(Heading, 1, 1)
                             ReportPrinter.WriteBlankLine(Heading)
@@ -930,7 +930,7 @@ PastLoop1:
                         If Row = 0 Then
                             Heading.TitleRuler = Q(5)
                             ReportPrinter.WriteTitleBlock(Heading)
-                            ProgressReporter.DoEvents2()
+                            ProgressReporter.DoEvents()
                             ReportPrinter.ApplyTabStops(Q(1), Heading)
                             ReportPrinter.ApplyFormatting(Heading, 1, 1)
                             ReportPrinter.WriteBlankLine(Heading)

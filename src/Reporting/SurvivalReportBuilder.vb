@@ -42,7 +42,7 @@ Friend NotInheritable Class SurvivalReportBuilder
         End If
         ReportPrinter.ResetDocument(_he)
         ReportPrinter.SetStandardRulers(_rulers, 14)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ReportWriter3.LoadData(_km, _rows, panel)
         If _km.FormError <> "" Then
             message = _km.FormError

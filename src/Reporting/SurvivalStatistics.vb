@@ -40,7 +40,7 @@ Module SurvivalStatistics
             ' Writes a progress note every 50 rows.
             If row Mod 50 = 0 Then
                 NoteWriter.AppendText(panel.RichTextBox_Notes, StringTable.GetString(920181) & CStr(row))
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
             If FilterEngine.IsRowAllowed(row) Then
                 Call CellWriter.ReadRecord(row, data.Variables, values, record, badValue)
@@ -145,7 +145,7 @@ Module SurvivalStatistics
                 End If
             End If
         Next row
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         If data.RowCount < 3 Then
             errorMessage = StringTable.GetString(843432)
             Exit Sub
@@ -177,7 +177,7 @@ Module SurvivalStatistics
         ' Drops the unused slots after the kept rows.
         ReDim Preserve rows(0 To data.RowCount)
         data.NumObs = 0
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ReDim data.Groups(0 To data.NumGroups)
         WeibullEstimator.InitializeWeibullParms(data.Groups(0).wPP)
         WeibullEstimator.InitializeWeibullParms(data.Groups(0).wMLE)
@@ -350,7 +350,7 @@ Module SurvivalStatistics
             Exit Sub
         End If
         data.RowCount = data.NumValues
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ReDim rows(0 To data.RowCount)
         For k = 1 To data.RowCount
             ' Callers then see one row per time, group and code.
@@ -1211,7 +1211,7 @@ Module SurvivalStatistics
             For grp = 1 To censorData.NumGroups
                 censorData.CurrentGroup = grp
                 WeibullEstimator.ComputeRankHazards(censorData, censorGroups)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             Next grp
 
             deathData = data.Clone()                                   'now repeat it from the death perspective
@@ -1236,7 +1236,7 @@ Module SurvivalStatistics
             For grp = 1 To deathData.NumGroups
                 deathData.CurrentGroup = grp
                 WeibullEstimator.ComputeRankHazards(deathData, deathGroups)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             Next grp
             ReDim kmSurvival(0 To 2, 0 To censorData.RowCount)
             ReDim censorByGroup(0 To 2, 0 To censorData.RowCount)   'dimension by columns

@@ -33,7 +33,7 @@ Partial Friend NotInheritable Class TwoStageRegression
 			  For rp = 1 To _model.NumRowsAfterFilter
 					' Yields to the UI every 1000 rows so long listings don't freeze the form.
 					If rp Mod 1000 = 0 Then
-						ProgressReporter.DoEvents2()
+						ProgressReporter.DoEvents()
 					End If
 
 					' A zero line count means a new page, so the title block and column headings
@@ -42,7 +42,7 @@ Partial Friend NotInheritable Class TwoStageRegression
 
 						_report.TitleRuler = _rulers(9)
 
-						ProgressReporter.DoEvents2()
+						ProgressReporter.DoEvents()
 
 						ReportPrinter.WriteTitleBlock(_report)
 

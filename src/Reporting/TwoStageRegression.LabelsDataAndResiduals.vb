@@ -143,7 +143,7 @@ Namespace Reporting
                 ' Every 100 rows, this yields to the UI and posts the current row number to the
                 ' notes.
                 If (_rowIndex Mod 100 = 0) Then
-                    Call ProgressReporter.DoEvents2()
+                    Call ProgressReporter.DoEvents()
                     NoteWriter.AppendText(_parentPanel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(_rowIndex))
                 End If
                 '...NEED ITEM TO GET NEXT ROW WHEN MISSING
@@ -178,7 +178,7 @@ Namespace Reporting
                 End If
             Next
 
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
             '******************************************************************************************************
             _observationCount = _model.N
 
@@ -227,7 +227,7 @@ Namespace Reporting
                              _model.NumXexVars + _model.NumVenVars
 
             For rowNo = 1 To _model.NumRowsNoMissing
-                If (rowNo Mod 30 = 0) Then Call ProgressReporter.DoEvents2()
+                If (rowNo Mod 30 = 0) Then Call ProgressReporter.DoEvents()
                 ' Only rows recorded as complete in ReadData are revisited, so missingFlag is not
                 ' checked again here.
                 row = _model.RowsNoMissing(rowNo)
@@ -273,7 +273,7 @@ Namespace Reporting
             Next
 
             '********************SUBROUTINE Exit EXIT**********************************************************
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
             '******************************************************************************************************
         End Sub
 

@@ -32,7 +32,7 @@ Partial Friend NotInheritable Class TwoStageRegression
                 ReportPrinter.ApplyRulerPreset(2, nsh, d)
                 _report.TitleRuler = _rulers(1)
                 ReportPrinter.WriteTitleBlock(_report)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 ReportPrinter.ApplyTabStops(_rulers(1), _report)
                 ReportPrinter.ApplyFormatting(_report, 1, 1)
                 ReportPrinter.WriteTitle2(StringTable.GetString(1334955), 0, _report)

@@ -235,7 +235,7 @@ Partial Friend NotInheritable Class TwoStageRegression
 
       _totalRows = _plotIndex
 
-      Call ProgressReporter.DoEvents2()
+      Call ProgressReporter.DoEvents()
       Call ReportPrinter.ResetDocument(_report)
       Call InitRulers()
 
@@ -255,7 +255,7 @@ Partial Friend NotInheritable Class TwoStageRegression
          ' section list below is resolved.
          If _filterState = -1 And _lineHeight = 0 Then
             Call ComputeResiduals()
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
 
             With _parentPanel
                Call NoteWriter.AppendText(.RichTextBox_Notes, _labelTable(140))
@@ -274,7 +274,7 @@ Partial Friend NotInheritable Class TwoStageRegression
                   BetaRow = 2
                End If
                For RowName = BetaRow To _model.NumXexVars + _model.NumVenVars + _model.Intercept
-                  Call ProgressReporter.DoEvents2()
+                  Call ProgressReporter.DoEvents()
                   Call PlotScatter(RowName, 5, 24, 25, 210)
                Next RowName
             End If
@@ -284,7 +284,7 @@ Partial Friend NotInheritable Class TwoStageRegression
                histLabel = StringTable.GetString(567891) & _model.Collab(1)
                Call ArraySorter.Sort(_model.NumRowsNoMissing, _yValues)
                Call PlotRenderer.CreateHistogram("", _plotSpecs(254).ParagraphValues(0), CInt(_plotSpecs(255).ParagraphValues(0)), _plotSpecs(254).ListIndex, _sectionIndex, _sectionNames, _model.NumRowsNoMissing, _residualSums, histTitle, histLabel, _parentPanel)
-               Call ProgressReporter.DoEvents2()
+               Call ProgressReporter.DoEvents()
             End If
 
             If _decimalPlaces <> 0 Then
@@ -293,7 +293,7 @@ Partial Friend NotInheritable Class TwoStageRegression
                Call PlotRenderer.CreateProbPlot(_plotSpecs(258), _plotSpecs(259), _sheetCount, _sectionIndex, _sectionNames, _model.NumRowsNoMissing, _yValues, probLabel, _parentPanel, 1, 0)
             End If
 
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
 
             _report.Ptt.Title = StringTable.GetString(1333932)
             _report.Ptt.Line1a = StringTable.GetString(583595)
@@ -335,7 +335,7 @@ Partial Friend NotInheritable Class TwoStageRegression
             Call ReportPrinter.InsertPageBreakIfNeeded(_report)
             ReportSettings.PageLayout.CurrentPage = 0
          End If
-         Call ProgressReporter.DoEvents2()
+         Call ProgressReporter.DoEvents()
       Next _missingCode
 
       Call ReportPrinter.ReserveSectionSlots(_groupCount, _rulerPosition, _sectionLists, _labelTable)

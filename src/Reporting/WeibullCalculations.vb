@@ -351,7 +351,7 @@ Module WeibullCalculations
          ' Report progress every 50 rows
          If (IROW Mod 50) = 0 Then
             NoteWriter.AppendText(frmMain.RichTextBox_Notes, StringTable.GetString(920181) & CStr(IROW))
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
          End If
 
          If FilterEngine.IsRowAllowed(IROW) Then
@@ -524,7 +524,7 @@ Module WeibullCalculations
       LineRec.obscount = NOBS
 
       'Report that we are done reading rows
-      ProgressReporter.DoEvents2()
+      ProgressReporter.DoEvents()
 
       If NOBS < 3 Then
          ErrorMsg = StringTable.GetString(1019740)
@@ -559,7 +559,7 @@ Module WeibullCalculations
       Wgrp.RowCounter = 0
 
       'Report that we are done sorting rows
-      ProgressReporter.DoEvents2()
+      ProgressReporter.DoEvents()
 
       'Resize group information array
       ReDim Wgrp.Groups(Wgrp.Ngroups)
@@ -1060,7 +1060,7 @@ Module WeibullCalculations
             Wgrp.Groups(Wgrp.IGroup).wPP.DeIters = Iter
             If Iter Mod 5 = 0 Then
                NoteWriter.AppendText(frmMain.RichTextBox_Notes, StringTable.GetString(1019910) & CStr(Iter))
-               ProgressReporter.DoEvents2()
+               ProgressReporter.DoEvents()
             End If
 
             Improved = 0
@@ -1391,7 +1391,7 @@ Module WeibullCalculations
          End With
       Next irow
 
-      ProgressReporter.DoEvents2()
+      ProgressReporter.DoEvents()
 
       If NFail > 1 Then
          TLast = Tf(NFail)
@@ -1413,7 +1413,7 @@ Module WeibullCalculations
 
          For ipt = 1 To NPoints
             If ipt Mod 50 = 0 Then
-               ProgressReporter.DoEvents2()
+               ProgressReporter.DoEvents()
             End If
             T = XHaz(0, ipt)
             ' Times past MaxFailTime get -1.7E+308 in all four outputs.

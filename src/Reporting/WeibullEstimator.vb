@@ -582,7 +582,7 @@ Module WeibullEstimator
             covariance = -DD * PP
         End If
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         shapeSE = Math.Sqrt(shapeVariance)
         scaleSE = Math.Sqrt(scaleVariance)
@@ -829,7 +829,7 @@ Module WeibullEstimator
                     change = 1
                     Do While change > Nd And iteration < MaxIter
                         iteration = iteration + 1
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         sVt_1 = ictime
                         sVt_2 = LL
 

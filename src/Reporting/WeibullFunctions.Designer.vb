@@ -866,7 +866,7 @@ Module WeibullFunctions
             mixFactor = data.MixFactor
             crossover = data.CrossoverProbability
             'generate the candidate points
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             For index = 1 To popSize
                 For parm = 1 To parmCount
@@ -898,7 +898,7 @@ Module WeibullFunctions
                     With panel
                         NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(1019945) & iteration)
                     End With
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
                 'generate test points
                 replacements = 0
@@ -989,7 +989,7 @@ Module WeibullFunctions
                         With panel
                             NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(1019978) & iteration)
                         End With
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                     End If
                     .wMLE.iter = iteration
                     .wMLE.NwIters = iteration
@@ -1073,7 +1073,7 @@ Module WeibullFunctions
                 Exit Do
             Loop
             'end newton-raphson calculations
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             'save information matrix
             ReDim .wMLE.Vc1(0 To parmCount, 0 To parmCount)
             For parm = 1 To freeCount

@@ -382,14 +382,14 @@ Partial Friend NotInheritable Class WeibullReportBuilder
         ReportPrinter.ResetDocument(_heSection)
         InitializeRulers()
         SetPlotTitles()
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ' LoadInputs reports problems through _outputPath. Any nonempty text there stops the run
         ' with that message.
         LoadInputs()
         If Len(_outputPath) > 0 Then
             GoTo L2
         End If
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         NoteWriter.AppendText(_panelForm.RichTextBox_Notes, _labels(53))
 
         ReDim _cellGrid(_maxIndex, _dataSet.MaxRows)
@@ -501,16 +501,16 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                         WeibullCalculations.ComputeConfidenceBounds(_linePlotParms.NumSurvivors, _tableA, _covarianceMatrix, _confidenceMatrix, _standardErrorMatrix, _weibullRowsCopy, _dataSet)
                     End If
                 End If
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             Next
             ComputeSurvivalCurves()
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             FillTimeTable()
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ReportSettings.PageLayout.PageBreakFlag = 0
             NoteWriter.AppendText(_panelForm.RichTextBox_Notes, _labels(33))
             _pageWidth = CInt(_plotSpecs(66).Values(0))
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' The order of these blocks sets the order of the sections in the report. Each
             ' AddSectionEntry precedes the writer it indexes.
             For _groupIndex = 1 To _dataSet.NumGroups
@@ -675,7 +675,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
             ReportSettings.PageLayout.PageBreakFlag = 0
             NoteWriter.AppendText(_panelForm.RichTextBox_Notes, _labels(33))
             _pageWidth = CInt(_plotSpecs(66).Values(0))
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             For _groupIndex = 1 To _dataSet.NumGroups
                 _dataSet.GroupIndex = _groupIndex
                 If _pageWidth <> 0 Then
@@ -690,7 +690,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
             Next
             ConfigureRulers()
         End If
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ReportPrinter.ReserveSectionSlots(0, _sectionCount, _sectionList, _labels)
         _panelForm.WriteProcSettingsReport(1, _heSection)
 ' Common exit after success or a handled error: refreshes the page display and restores the

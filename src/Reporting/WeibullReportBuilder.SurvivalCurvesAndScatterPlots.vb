@@ -9,7 +9,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
         ' not parsed.
         If Len(_outputPath) > 0 Then Exit Sub
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ' A blank range spec is replaced by the default and stored back, so later readers see the
         ' same text.
         If Len(Trim(_plotSpecs(11).Values(0))) = 0 Then
@@ -71,7 +71,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
         _sumValue = 0
 
         For _groupIndex = 1 To _dataSet.NumGroups
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             With _dataSet.Groups(_groupIndex)
                 ' With at least one interval, NumSurvivors of 1 or less still gives a finite step.
                 _intervalDivisor = _linePlotParms.NumSurvivors - 1      'adjusted failures

@@ -152,7 +152,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 				ReDim _flagValues(_chartParams.SubgroupSize)
 				' Every 1000 rows the UI is pumped and progress is written to the notes.
 				If i Mod 1000 = 0 Then
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					With _panelForm
 						NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(987197) & i)
 					End With
@@ -378,7 +378,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 
 			For RowIndex = _chartParams.First To _chartParams.Last
 				If RowIndex Mod 1000 = 0 Then
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					With _panelForm
 						NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(570922) & RowIndex)
 					End With
@@ -602,7 +602,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 			Next
 		End If
 
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 		' Stop if no subgroup had a value.
 		If _chartParams.MaxCount <= 0 Or _chartParams.obscount < 1 Then
@@ -649,7 +649,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 				_maxFactor = -1.7E+308
 				For _barCount = 1 To _chartParams.obscount
 					If _barCount Mod 1000 = 0 Then
-						ProgressReporter.DoEvents2()
+						ProgressReporter.DoEvents()
 						With _panelForm
 							NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(570922) & _barCount)
 						End With
@@ -675,7 +675,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 					If _axisAngle <> -1.7E+308 Then _maxFactor = _axisAngle
 
 				Next
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				If _flagCount > 0 Then
 					_scaleValue = (_scaleLimit / _flagCount)
 				Else
@@ -787,7 +787,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 				End If
 			End If
 
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			SigmaMultiplierTable(ColumnIndex, 0) = _plotGridY(ColumnIndex, 0)
 			CenterTable(ColumnIndex, 0) = _massMatrix(ColumnIndex, 0)
 			F1CenterTable(ColumnIndex, 0) = _sectionGrid(ColumnIndex, 0)

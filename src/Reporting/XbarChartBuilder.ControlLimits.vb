@@ -65,7 +65,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
                 End If
             End If
             ' Yields to the UI between steps so the form stays responsive during long loops.
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             If (_chartParams.SecondaryFlag <> 0) Then 'R-chart
                 UpperBarTemp = CenterValue + _chartParams.SecondaryMult * CurrentSigma
@@ -81,7 +81,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 
             ControlChartRules.FitSegmentRegression(ColumnIndex, _chartParams.obscount, _chartParams.ChartType, _chartParams.RangeChart, ChartTypes, _chartParams.arbar(ColumnIndex), _chartParams.brbar(ColumnIndex), _panelForm)
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         Next
     End Sub
     ''' <summary>

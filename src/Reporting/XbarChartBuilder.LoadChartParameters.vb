@@ -297,7 +297,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
         _chartParams.ShowEwmaR = _annotationItems(52).ParagraphValues(0)
         _chartParams.Ewma = MathHelper.ReadDouble(_annotationItems(17).ParagraphValues(0))
         ' get the ewmaFactor in case they use it
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
         ' EwmaFactor = λ/(2 − λ), the variance factor of an EWMA statistic; for example, λ = 0.2
         ' gives 0.2/1.8 ≈ 0.111. It is set only when one of the EWMA lines is shown.
         If _chartParams.ShowEwmaXbar <> 0 Or _chartParams.ShowEwmaR <> 0 Then
@@ -366,7 +366,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
         _maxRows = 2 : ReDim _cellIndices(_maxRows), _labelGrid(_maxRows, 1)
         CellWriter.LoadFactorOrder(1, _annotationItems(56).ParagraphValues(0), _cellIndices, _labelGrid)
         CellWriter.LoadFactorOrder(2, _annotationItems(57).ParagraphValues(0), _cellIndices, _labelGrid)
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
         _dofCount = SpecParser.ReadFirstValue(0, _annotationItems(56).ParagraphValues(0))
         _seedValue = SpecParser.ReadFirstValue(0, _annotationItems(57).ParagraphValues(0))
         ' determine if need to order the groups
@@ -418,7 +418,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
             If _panelIndex <= _chartParams.NumVars And _panelIndex > 1 Then If Math.Abs(_factorsO(_panelIndex).Var.VarNo - _factorsO(_panelIndex - 1).Var.VarNo) > 1 Then _memberCount = 1
             _printCount = CellWriter.CountObservations(_factorsO(_panelIndex).Var.VarNo, _sectionId)
             If _printCount > _pageWidth Then _pageWidth = _printCount
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         Next _panelIndex
 
         ' get the subgroup name if there is no labelVar specified

@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
         _heType.TitleRuler = _rulers(6)
         ReportPrinter.WriteTitleBlock(_heType)
         ReportPrinter.ApplyTabStops(_rulers(1), _heType)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ReportPrinter.ApplyFormatting(_heType, 1, 1)
         _heType.FirstSectionTitle = 1
         ReportPrinter.WriteSection(StringTable.GetString(1083066) & _inputPath, StringTable.GetString(1083066) & _inputPath, 0, _heType)
@@ -70,7 +70,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
         ReportPrinter.ApplyFormatting(_heType, 0, 0)
         ReportPrinter.WriteCells(StringTable.GetString(372550), 0, _chartParams.xbarLow(ColumnIndex), _decimalPlaces, _chartParams.xbarUp(ColumnIndex), _decimalPlaces, _heType)
         ReportPrinter.WriteBlankLine(_heType)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ReportPrinter.ApplyTabStops(_rulers(11), _heType)
         ReportPrinter.ApplyFormatting(_heType, 1, 1)

@@ -19,7 +19,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 		For _jointCount = 1 To _chartParams.obscount
 			' Every 1000 observations the UI is given a turn and the running count is logged.
 			If _jointCount Mod 1000 = 0 Then
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(570922) & _jointCount)
 			End If
 
@@ -63,7 +63,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 
 		For _barCount = 1 To _chartParams.obscount
 			If _barCount Mod 1000 = 0 Then
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(570922) & _barCount)
 			End If
 
@@ -157,7 +157,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 			End If
 		Next
 
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 	End Sub
 
 	Private Sub DetectRunRules()
@@ -182,7 +182,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 
 			For _barCount = 1 To _chartParams.obscount
 				If _barCount Mod 1000 = 0 Then
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(570922) & _barCount)
 				End If
 
@@ -209,7 +209,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 				End If
 			Next
 
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 		Next
 	End Sub
 

@@ -262,7 +262,7 @@ Namespace Reporting
             ChartParameters.MaWidth = CInt(MathHelper.ReadDouble(ChartRecords(18).value(0)))
             ChartParameters.ShowEwmaR = CInt(ChartRecords(52).value(0))
             ChartParameters.Ewma = MathHelper.ReadDouble(ChartRecords(17).value(0))
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' EWMA variance factor λ/(2−λ), e.g. Ewma 0.2 gives 0.2/1.8 ≈ 0.111. It is computed
             ' only when an EWMA plot is requested.
             If ChartParameters.ShowEwmaXbar <> 0 Or ChartParameters.ShowEwmaR <> 0 Then
@@ -331,7 +331,7 @@ Namespace Reporting
             ReDim _plotCellIndex(_limitCount, 1)
             CellWriter.ParseCellList(1, ChartRecords(56).value(0), _rankList, _plotCellIndex)
             CellWriter.ParseCellList(2, ChartRecords(57).value(0), _rankList, _plotCellIndex)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             _matrixSize = SpecParser.ReadFirstValue(0, ChartRecords(56).value(0))
             _bandCount = SpecParser.ReadFirstValue(0, ChartRecords(57).value(0))
             ' _lastPage becomes 1 as soon as either cell list holds a positive cell index. Both
@@ -401,7 +401,7 @@ Namespace Reporting
                 If _matrixOrder > _printFlag Then
                     _printFlag = _matrixOrder
                 End If
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             Next
             ' Single-response input replaces that maximum. It uses the subgroup variable's count
             ' when subgroups come from a variable, and the response variable's count when a fixed

@@ -127,7 +127,7 @@ If ChartParameters.InputType = 0 Then
 		Redim _flagArray(ChartParameters.SubgroupSize)
 		' Every 1000 rows, yield to the UI and post the row reached.
 		If i Mod 1000 = 0 Then
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			NoteWriter.AppendText(ChartPanel.RichTextBox_Notes, StringTable.GetString(987197) & CStr(i))
 		End If
 		CellWriter.ReadGridRecord(i, ChartParameters.SubgroupSize, ChartGrid, _flagArray, _doseRecords, _colStart)
@@ -289,7 +289,7 @@ Else
 	Redim SegmentLabels(ChartParameters.Last)
 	For CurrentRow = ChartParameters.First To ChartParameters.Last
 		If CurrentRow Mod 1000 = 0 Then
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 			NoteWriter.AppendText(ChartPanel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(CurrentRow))
 		End If
 		' Filtered and invalid rows are skipped without using an observation index.
@@ -451,7 +451,7 @@ If _rPlotEnabled <> 0 Then
 		End If
 	Next PointIndex
 End If
-ProgressReporter.DoEvents2()
+ProgressReporter.DoEvents()
 ' Stop when no row gave any value.
 If ChartParameters.MaxCount <= 0 Or ChartParameters.obscount < 1 Then
 	ErrorMessage = _columnHeaders(117)
@@ -492,7 +492,7 @@ For ChartIndex = 1 To RowCount
 		_yUpperBound = -1.7e+308
 		For PointIndex = 1 To ChartParameters.obscount
 			If PointIndex Mod 1000 = 0 Then
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				NoteWriter.AppendText(ChartPanel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(PointIndex))
 			End If
 			_plotSeriesScale = ChartStatistics(PointIndex).xbar
@@ -506,7 +506,7 @@ For ChartIndex = 1 To RowCount
 			End If
 			If _plotSeriesScale <> -1.7e+308 Then _yUpperBound = _plotSeriesScale
 		Next PointIndex
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		If _gridRows > 0 Then
 			_scaleOffset = _pValue / _gridRows
 		Else
@@ -603,7 +603,7 @@ For ChartIndex = 1 To RowCount
 			End If
 		End If
 	End If
-	ProgressReporter.DoEvents2()
+	ProgressReporter.DoEvents()
 	SigmaFactorTable(ChartIndex, 0) = _plotMatrix(ChartIndex, 0)
 	MeanTable(ChartIndex, 0) = _covarianceMatrix(ChartIndex, 0)
 	AlternateMeanTable(ChartIndex, 0) = _sectionGrid(ChartIndex, 0)

@@ -23,7 +23,7 @@ Friend NotInheritable Partial Class XbarChartBuilder2
 		For PointIndex = 1 To ChartParameters.obscount
 			' A note every 1000th point, so a run of 2500 points writes two notes.
 			If PointIndex Mod 1000 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 				NoteWriter.AppendText(ChartPanel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(PointIndex))
 			End If
 			
@@ -125,7 +125,7 @@ Friend NotInheritable Partial Class XbarChartBuilder2
 				End If
 			End If
 		Next PointIndex
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
 
 	End Sub
@@ -201,7 +201,7 @@ Friend NotInheritable Partial Class XbarChartBuilder2
                 End If
             End If
 
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
 
             ' Secondary candidates only widen the extremes; they are not stored per segment.
@@ -220,7 +220,7 @@ Friend NotInheritable Partial Class XbarChartBuilder2
             End If
                 ' Runs after this segment's center, sigma and bars are stored.
                 ControlChartRules.FitSegmentRegression(Me.ChartIndex, ChartParameters.obscount, ChartParameters.ChartType, ChartParameters.RangeChart, ChartStatistics, ChartParameters.arbar(Me.ChartIndex), ChartParameters.brbar(Me.ChartIndex), Me.ChartPanel)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 		Next Me.ChartIndex
 
 

@@ -78,7 +78,7 @@ Namespace Reporting
                     ' Every 1000 points the message queue is pumped and a progress note is
                     ' written, so long series keep the form responsive.
                     If PointIndex Mod 1000 = 0 Then
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         NoteWriter.AppendText(ChartPanel.RichTextBox_Notes, StringTable.GetString(570922) & PointIndex)
                     End If
                     ' The segment's sign is ignored. A point belongs to the chart whose index
@@ -104,7 +104,7 @@ Namespace Reporting
                     End If
 
                 Next PointIndex
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             Next ChartIndex
         End Sub
 
@@ -131,7 +131,7 @@ Namespace Reporting
             _header.TitleRuler = _rulers(6)
             ReportPrinter.WriteTitleBlock(_header)
             ReportPrinter.ApplyTabStops(_rulers(1), _header)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ReportPrinter.ApplyFormatting(_header, 1, 1)
             _header.FirstSectionTitle = 1
 

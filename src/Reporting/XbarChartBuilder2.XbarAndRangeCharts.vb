@@ -151,7 +151,7 @@ Namespace Reporting
                 ' Every 1000 observations the UI is given a turn and a progress note is written.
                 If _tickCount Mod 1000 = 0 Then
                     'Tell the user what point we are currently working on.
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(ChartPanel.RichTextBox_Notes, StringTable.GetString(570922) & _tickCount)
                 End If
                 ' Column 1 holds the subgroup mean and column 2 the range or standard deviation,

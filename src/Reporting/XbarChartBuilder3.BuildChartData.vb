@@ -165,7 +165,7 @@ Namespace Reporting
                     ReDim FlagValues(_chartParams.SubgroupSize)
                     ' Display status of the program every 1000 rows
                     If i Mod 1000 = 0 Then
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         With _panelForm
                             NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(987197) & CStr(i))
                         End With
@@ -387,7 +387,7 @@ Namespace Reporting
 
                     ' Display status of the program every 1000 rows
                     If RowCursor Mod 1000 = 0 Then
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         With _panelForm
                             NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(570922) & CStr(RowCursor))
                         End With
@@ -614,7 +614,7 @@ Namespace Reporting
 
             '*********************************************
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' If no subgroup holds a value, the error text is set and no limits are computed.
             If _chartParams.MaxCount <= 0 Or _chartParams.obscount < 1 Then
                 _errorMessage = LabelTexts(117)
@@ -678,7 +678,7 @@ Namespace Reporting
                     For _subgroupIndex = 1 To _chartParams.obscount
 
                         If _subgroupIndex Mod 1000 = 0 Then
-                            ProgressReporter.DoEvents2()
+                            ProgressReporter.DoEvents()
                             With _panelForm
                                 NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(570922) & CStr(_subgroupIndex))
                             End With
@@ -701,7 +701,7 @@ Namespace Reporting
                         If SecondCenter <> -1.7E+308 Then RightMargin = SecondCenter
                     Next
 
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
 
                     ' WeightFactor is the average moving range over the PrintCount differences
                     ' actually formed.
@@ -813,7 +813,7 @@ Namespace Reporting
                     End If
                 End If
 
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 ' The four columns are copied into FirstMatrix, CenterTable, MeanTable and
                 ' SecondTable before the loop ends. Column 0 of SecondMatrix and FirstTable is

@@ -22,7 +22,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
         For _subgroupIndex = 1 To _chartParams.obscount
             ' Every 1000 subgroups, yield to the UI and write a progress note.
             If _subgroupIndex Mod 1000 = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(_panelForm.RichTextBox_Notes, (StringTable.GetString(570922)) & (_subgroupIndex))
             End If
             ' A negative segment number maps to the same segment as its absolute value.
@@ -112,7 +112,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
                 End If
             End If
         Next
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
     End Sub
 
     ''' <summary>
@@ -139,7 +139,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
             ' Every subgroup is scanned for every segment, which costs segments × observations.
             For _subgroupIndex = 1 To _chartParams.obscount
                 If _subgroupIndex Mod 1000 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(_panelForm.RichTextBox_Notes, (StringTable.GetString(570922)) & (_subgroupIndex))
                 End If
                 If FirstSection = System.Math.Abs(BarTypes(_subgroupIndex).Segment) Then
@@ -162,7 +162,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
                     End If
                 End If
             Next
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         Next
     End Sub
 End Class

@@ -74,7 +74,7 @@ Namespace Reporting
                         _chartParams.sbarUp(FirstSection) = FourthRatio
                     End If
                 End If
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 ' Secondary limits only widen the axis extremes. They are never written to the
                 ' limit arrays.
                 If _chartParams.SecondaryFlag <> 0 Then
@@ -97,7 +97,7 @@ Namespace Reporting
                     End If
                 End If
                 ControlChartRules.FitSegmentRegression(FirstSection, _chartParams.obscount, _chartParams.ChartType, _chartParams.RangeChart, BarTypes, _chartParams.arbar(FirstSection), _chartParams.brbar(FirstSection), _panelForm)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             Next
         End Sub
 

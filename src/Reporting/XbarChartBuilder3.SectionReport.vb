@@ -27,7 +27,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
         HeInfo.TitleRuler = _rulers(6)
         ReportPrinter.WriteTitleBlock(HeInfo)
         ReportPrinter.ApplyTabStops(_rulers(1), HeInfo)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ReportPrinter.ApplyFormatting(HeInfo, 1, 1)
         HeInfo.FirstSectionTitle = 1
         ' Each section heading is preceded by FirstSectionTitle = 1 and followed by
@@ -90,7 +90,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
         ReportPrinter.WriteCells(StringTable.GetString(372550), 0, _chartParams.xbarLow(FirstSection), StartIndex, _chartParams.xbarUp(FirstSection), StartIndex, HeInfo)
         ReportPrinter.WriteCells(SubtitleText, 0, FirstPosition, StartIndex, SecondPosition, StartIndex, HeInfo)
         ReportPrinter.WriteBlankLine(HeInfo)
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ReportPrinter.ApplyTabStops(_rulers(11), HeInfo)
         ReportPrinter.ApplyFormatting(HeInfo, 1, 1)
         HeInfo.FirstSectionTitle = 1

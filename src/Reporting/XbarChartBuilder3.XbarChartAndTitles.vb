@@ -203,7 +203,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
 		For LineCount = 1 To _chartParams.obscount
 			' Progress is noted every 1000 rows, such as row 1000 and row 2000.
 			If LineCount Mod 1000 = 0 Then
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				dtnotes = _panelForm.RichTextBox_Notes
 				NoteWriter.AppendText(dtnotes, StringTable.GetString(570922) & CStr(LineCount))
 				_panelForm.RichTextBox_Notes = dtnotes

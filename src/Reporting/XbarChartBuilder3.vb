@@ -275,7 +275,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
 		_chartParams.MaWidth = CInt(MathHelper.ReadDouble(RulerInfos(18).ParagraphValues(0)))
 		_chartParams.ShowEwmaR = CInt(RulerInfos(52).ParagraphValues(0))
 		_chartParams.Ewma = MathHelper.ReadDouble(RulerInfos(17).ParagraphValues(0))
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		' Only computed when an EWMA plot is shown. For example, Ewma 0.2 gives 0.2 / 1.8 ≈ 0.111.
 		' This is Double division, so an Ewma of 2 gives Infinity rather than an error.
 		If Not _chartParams.ShowEwmaXbar = 0 Or Not _chartParams.ShowEwmaR = 0 Then
@@ -356,7 +356,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
 		ReDim DeltaGrid(FirstSpan, 1)
 		Call CellWriter.ReadColumnRange(1, RulerInfos(56).ParagraphValues(0), ItemLevels, DeltaGrid)
 		Call CellWriter.ReadColumnRange(2, RulerInfos(57).ParagraphValues(0), ItemLevels, DeltaGrid)
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		TableCount = SpecParser.ReadFirstValue(0, RulerInfos(56).ParagraphValues(0))
 		ModeIndex = SpecParser.ReadFirstValue(0, RulerInfos(57).ParagraphValues(0))
 		FirstDeltaCount = 0
@@ -421,7 +421,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
 			If PrintIndex > FirstColumn Then
 				FirstColumn = PrintIndex
 			End If
-			ProgressReporter.DoEvents2()
+			ProgressReporter.DoEvents()
 		Next
 		' With response and subgroup input, the row count comes from the subgroup variable or the
 		' response variable, not from the widest column.

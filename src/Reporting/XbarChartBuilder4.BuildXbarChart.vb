@@ -179,7 +179,7 @@ Partial Friend NotInheritable Class XbarChartBuilder4
             ControlChartRules.ParseSampleText(Entries(31).ParagraphValues(0), .LowerSpecFlag, .LowerSpec)
             ControlChartRules.ParseSampleText(Entries(32).ParagraphValues(0), .UpperSpecFlag, .UpperSpec)
         End With
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         If QcParams.StageType = 0 Then
             ' Unstaged charts load one fixed mean. Staged charts load per-stage values using the
@@ -237,7 +237,7 @@ Partial Friend NotInheritable Class XbarChartBuilder4
         ' Level is read again here so the counts taken for the keep/remove and stage variables
         ' above do not carry into NumRows.
         Level = CellWriter.GetCount()
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         If QcParams.ChartType <> 2 Then
             CellWriter.ReadVariables(Entries(1).ParagraphValues(0), 0, 0, Stage, FactorsB)
@@ -248,7 +248,7 @@ Partial Friend NotInheritable Class XbarChartBuilder4
                 ' CountObservations takes the running Level and returns the new count, so each
                 ' chart variable narrows the row count that later becomes NumRows.
                 Level = CellWriter.CountObservations(Flags, Level)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
             ' A Flags of 0 means no first chart variable was found, and the build stops with a
             ' message.
@@ -264,7 +264,7 @@ Partial Friend NotInheritable Class XbarChartBuilder4
             Factors(QcParams.NumVars) = FactorsB(1)
             Mode = Factors(QcParams.NumVars).Var.VarNo
             Level = CellWriter.CountObservations(Mode, Level)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         End If
         ' A Mode of 0 means no second chart variable was found, and the build stops with a
         ' message.
@@ -279,7 +279,7 @@ Partial Friend NotInheritable Class XbarChartBuilder4
             QcParams.LabelVarFormat = FactorsB(1).Var.Format
             QcParams.LabelVarDataType = FactorsB(1).Var.DataType
             Depth = CellWriter.CountObservations(QcParams.LabelVar, Level)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         End If
 
         QcParams.PointLabelVar = SpecParser.ReadFirstValue(0, Entries(228).ParagraphValues(0))
@@ -364,7 +364,7 @@ Partial Friend NotInheritable Class XbarChartBuilder4
 
         Next
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         If QcParams.LabelVar > 0 Then
             CellWriter.LoadColumnFormat(ImportModels.ChartColumnCodes.FormatDefinition, QcParams.LabelVar, VariableInfo)

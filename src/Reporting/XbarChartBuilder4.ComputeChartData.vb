@@ -54,7 +54,7 @@ Partial Friend NotInheritable Class XbarChartBuilder4
         ReDim Headers(QcParams.Last)
         ReDim Units(QcParams.Last)
         For ColumnCount = QcParams.First To QcParams.Last
-            If ColumnCount Mod 100 = 0 Then ProgressReporter.DoEvents2()
+            If ColumnCount Mod 100 = 0 Then ProgressReporter.DoEvents()
             If FilterEngine.IsRowAllowed(ColumnCount) Then
                 IsDirty = RowHasData(ColumnCount)
                 If IsDirty Then
@@ -156,7 +156,7 @@ Partial Friend NotInheritable Class XbarChartBuilder4
                 End If
             End If
         Next
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ' Index 0 is never filled; points run from 1 to obscount.
         ReDim Preserve XBars(QcParams.obscount)
         For ColorIndex = 1 To PanelLeft
@@ -222,7 +222,7 @@ Partial Friend NotInheritable Class XbarChartBuilder4
             QcParams.pBarLow(ColorIndex) = 1.7E+308
             QcParams.pBarUp(ColorIndex) = -1.7E+308
             For HoverIndex = 1 To QcParams.obscount
-                If HoverIndex Mod 100 = 0 Then ProgressReporter.DoEvents2()
+                If HoverIndex Mod 100 = 0 Then ProgressReporter.DoEvents()
                 ' Matching on the absolute segment gives points outside a calculation range the
                 ' limits of the stage before them. Points before all stages get stage 1's limits.
                 If System.Math.Abs(XBars(HoverIndex).Segment) = ColorIndex Then
@@ -259,7 +259,7 @@ Partial Friend NotInheritable Class XbarChartBuilder4
                     End Select
                 End If
             Next
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' A proportion or rate cannot go below zero, so the lowest limit is floored at 0.
             If QcParams.pBarLow(ColorIndex) < 0.0# Then
                 QcParams.pBarLow(ColorIndex) = 0.0#

@@ -138,10 +138,10 @@ Namespace Reporting
             Lookup(1) = 1
             For TickCount = 1 To QcParams.obscount
                 ' Yields every 500 subgroups, with one more call after the loop for the remainder.
-                If TickCount Mod 500 = 0 Then ProgressReporter.DoEvents2()
+                If TickCount Mod 500 = 0 Then ProgressReporter.DoEvents()
                 CellWriter.ConvertValue(XBars(TickCount).xbar, 1, 1, XBars(TickCount).Row, Lookup, Matrix)
             Next TickCount
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         End Sub
 
         Private Sub SetReportTitles()

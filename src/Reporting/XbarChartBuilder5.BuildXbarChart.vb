@@ -164,7 +164,7 @@ Partial NotInheritable Class XbarChartBuilder5
         ControlChartRules.ParseSampleText(_entryArray(32).Values(0), _chartParams.UpperSpecFlag, _chartParams.UpperSpec)
 
         '*************** GET COLUMN *****************
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ' A single-stage chart reads one fixed mean from entries 33 to 35; staged charts read one
         ' per stage into _valuesF.
@@ -214,7 +214,7 @@ Partial NotInheritable Class XbarChartBuilder5
         'Get the X Column
         _chartParams.NumVars = 0
         _rowCount = CellWriter.GetCount()
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         ' ChartType is set to 0 at the start, so in this method the X column is always read and
         ' required.
         If _chartParams.ChartType <> 2 Then
@@ -227,7 +227,7 @@ Partial NotInheritable Class XbarChartBuilder5
                 ' read decides NumRows below. Label counts go to other fields and do not change
                 ' it.
                 _rowCount = CellWriter.CountObservations(_columnCount, _rowCount)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
             If (_columnCount = 0) Then
                 _errorMessage = StringTable.GetString(923228)
@@ -241,7 +241,7 @@ Partial NotInheritable Class XbarChartBuilder5
             _factorsA(_chartParams.NumVars) = _factorsB(1)
             _dimensionSix = _factorsA(_chartParams.NumVars).Var.VarNo
             _rowCount = CellWriter.CountObservations(_dimensionSix, _rowCount)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         End If
         ' The second data column is required in every case; without it the report stops with a
         ' message.
@@ -257,7 +257,7 @@ Partial NotInheritable Class XbarChartBuilder5
             _chartParams.LabelVarFormat = _factorsB(1).Var.Format
             _chartParams.LabelVarDataType = _factorsB(1).Var.DataType
             _startIndex = CellWriter.CountObservations(_chartParams.LabelVar, _rowCount)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         End If
 
         _chartParams.PointLabelVar = SpecParser.ReadFirstValue(0, _entryArray(228).Values(0))
@@ -347,7 +347,7 @@ Partial NotInheritable Class XbarChartBuilder5
         Next
 
         '***** GET COLUMNS IN COMPLEX VARIABLES BUFFER ******
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         If _chartParams.LabelVar > 0 Then
             CellWriter.GetVariableInfo(ImportModels.ChartColumnCodes.FormatDefinition, _chartParams.LabelVar, _varInfo)

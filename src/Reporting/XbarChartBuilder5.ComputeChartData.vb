@@ -52,7 +52,7 @@ Namespace Reporting
             ReDim _labelsA(_chartParams.Last)
             ReDim _keysB(_chartParams.Last)
             For _tickCount = _chartParams.First To _chartParams.Last
-                If _tickCount Mod 100 = 0 Then ProgressReporter.DoEvents2()
+                If _tickCount Mod 100 = 0 Then ProgressReporter.DoEvents()
                 If FilterEngine.IsRowAllowed(_tickCount) Then
                     _isReady = HasValidData(_tickCount)
                     If _isReady Then
@@ -141,7 +141,7 @@ Namespace Reporting
                     End If
                 End If
             Next
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ReDim Preserve _xbarData(_chartParams.obscount)
             For _rowIndex = 1 To _flagOne
                 ' Every segment needs at least one accepted row with positive total size, or the
@@ -201,7 +201,7 @@ Namespace Reporting
                 ' Uses Abs(Segment), so rows past a segment's end, and rows marked -1, get that
                 ' segment's limits without having counted toward its center.
                 For _colorIndex = 1 To _chartParams.obscount
-                    If _colorIndex Mod 100 = 0 Then ProgressReporter.DoEvents2()
+                    If _colorIndex Mod 100 = 0 Then ProgressReporter.DoEvents()
                     If Math.Abs(_xbarData(_colorIndex).Segment) = _rowIndex Then
 
                         _ratioValue = _xbarData(_colorIndex).Range
@@ -241,7 +241,7 @@ Namespace Reporting
                         End Select
                     End If
                 Next
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 ' A negative lower limit is raised to zero, since counts and ratios cannot go
                 ' below zero.
                 If _chartParams.pBarLow(_rowIndex) < 0 Then _chartParams.pBarLow(_rowIndex) = 0

@@ -27,7 +27,7 @@ Namespace Reporting
                 For _segmentIndex = 1 To _parameters.obscount
                     ' Every 1000 points the loop yields to the UI and logs how far it has got.
                     If _segmentIndex Mod 1000 = 0 Then
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(_segmentIndex))
                     End If
                     If XbarPoints(_segmentIndex).Segment = _rowIndex Then
@@ -107,7 +107,7 @@ Namespace Reporting
                 End If
                 '
                 If Style >= 8 Then Sampler.AndersonDarling(Style, Buffer, 2, Width, Height, ColumnIndex)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 ' Find bins and their respective bounds.
                 If _parameters.capcount(_rowIndex) > 0 Then
                     ' Raw counts become percentages here. For example, 3 of 150 values above the
@@ -146,7 +146,7 @@ Namespace Reporting
                     _parameters.bin(_rowIndex, 1).Upper = _parameters.bin(_rowIndex, 2).Lower
                     _parameters.bin(_rowIndex, 7).Lower = _parameters.bin(_rowIndex, 6).Upper
                 End If
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 ' A zero sigma would divide by zero, so z-scores and Cpk are set only for positive
                 ' sigma.
                 If _parameters.Sigma(_rowIndex) > 0 Then
@@ -210,7 +210,7 @@ Namespace Reporting
                         End If
                     End If
                 End If
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             Next _rowIndex
         End Sub
     End Class

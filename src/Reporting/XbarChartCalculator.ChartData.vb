@@ -151,7 +151,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
                 ReDim Enabled(_parameters.SubgroupSize) 'valid/invalid data point
                 ' Every 1000 rows the UI is pumped and progress is written to the notes box.
                 If index Mod 1000 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(987197) & index)
                 End If
                 CellWriter.ReadSubgroupRow(index, _parameters.SubgroupSize, Grid, Enabled, Options, Nodes)
@@ -372,7 +372,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
             For Tag = _parameters.First To _parameters.Last
 
                 If Tag Mod 1000 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & Tag)
                 End If
 
@@ -579,7 +579,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
             Next
         End If
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ' No usable subgroup: report it and skip all limit calculations.
         If _parameters.MaxCount <= 0 Or _parameters.obscount < 1 Then
@@ -634,7 +634,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
                 Clearance = -NC 'need some large value
                 For _segmentIndex = 1 To _parameters.obscount
                     If ((_segmentIndex Mod 1000) = 0) Then
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & _segmentIndex)
                     End If
                     CurrentXbar = XbarPoints(_segmentIndex).xbar
@@ -653,7 +653,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
                     End If
                 Next
 
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 If Group > 0 Then
                     Gain = Xi / Group
                 Else
@@ -760,7 +760,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
             End If
 
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' Snapshot of all four columns, taken before the Priority 1 pass below overwrites
             ' CenterMatrix and Covariance column 0.
             _sigmaTable(_rowIndex, 0) = CenterMatrix(_rowIndex, 0)

@@ -46,10 +46,10 @@ Partial Friend NotInheritable Class XbarChartCalculator
                 ' never span passes.
                 Clearance = -1.7E+308
                 For _segmentIndex = 1 To _parameters.obscount
-                    ' Every 1000 observations, DoEvents2 and a note keep the panel updating during
+                    ' Every 1000 observations, DoEvents and a note keep the panel updating during
                     ' long loops.
                     If _segmentIndex Mod 1000 = 0 Then
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(_segmentIndex))
                     End If
                     If _rowIndex = XbarPoints(_segmentIndex).Segment Then
@@ -80,7 +80,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
 
                 For _segmentIndex = 1 To _parameters.obscount   ' sum all groups
                     If _segmentIndex Mod 1000 = 0 Then
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(_segmentIndex))
                     End If
                     If _rowIndex = XbarPoints(_segmentIndex).Segment Then
@@ -114,7 +114,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
                 Projection(_rowIndex, _rawIndex) = Alpha   ' save grand mean
             Next
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             If IncludedGroups > 0 Then
                 SdSum = SdSum / IncludedGroups
@@ -139,7 +139,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
                 Forces(_rowIndex, 1) = 0
             End If
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             ' Sigma estimates from mean SD and mean range. The next pass reads the column Anchor
             ' picks, so each pass trims against the previous pass's result.
@@ -147,12 +147,12 @@ Partial Friend NotInheritable Class XbarChartCalculator
             Forces(_rowIndex, 2) = Bias / FirstStageBase
 
         Next
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
         For _rawIndex = 1 To 3
             Projection(_rowIndex, _rawIndex) = Alpha   ' rough grand mean
         Next
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
 
         ' Single observations get a second trimming on raw values. It starts again from the
         ' initial CenterMatrix and Covariance values, not the moving-range results. The limits
@@ -168,7 +168,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
                 SegmentCounts(_rowIndex) = 0
                 For _segmentIndex = 1 To _parameters.obscount
                     If _segmentIndex Mod 1000 = 0 Then
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(_segmentIndex))
                     End If
                     If XbarPoints(_segmentIndex).Segment = _rowIndex Then
@@ -181,7 +181,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
                         End If
                     End If
                 Next
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 If SegmentCounts(_rowIndex) > 1 Then
                     SegmentSums(_rowIndex) = SegmentSums(_rowIndex) / SegmentCounts(_rowIndex)
                     ' Sample variance is the sum of squares minus n times the mean squared, over
@@ -217,7 +217,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
             ControlLimitTable(_rowIndex, _rawIndex) = Flexibility(_rowIndex, _rawIndex)
         Next
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
     End Sub
 
 End Class

@@ -62,7 +62,7 @@ Friend NotInheritable Partial Class XbarChartCalculator
                     _parameters.sbarUp(_rowIndex) = Eta
                 End If
             End If
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' The secondary band uses Rotation instead of Angle and only widens the extent. No
             ' limit array stores it.
             If _parameters.SecondaryFlag Then
@@ -77,7 +77,7 @@ Friend NotInheritable Partial Class XbarChartCalculator
                 End If
             End If
             ControlChartRules.FitSegmentRegression(_rowIndex, _parameters.obscount, _parameters.ChartType, _parameters.RangeChart, XbarPoints, _parameters.arbar(_rowIndex), _parameters.brbar(_rowIndex), _panel)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
         Next
     End Sub
 

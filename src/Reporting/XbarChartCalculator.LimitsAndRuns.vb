@@ -17,7 +17,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
         For Repeats = 1 To _parameters.obscount
             ' Every 1000th observation writes a progress note with the running count.
             If (Repeats Mod 1000) = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(Repeats))
             End If
 
@@ -63,7 +63,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
 
         For _segmentIndex = 1 To _parameters.obscount
             If (_segmentIndex Mod 1000) = 0 Then
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
                 NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(_segmentIndex))
             End If
 
@@ -162,7 +162,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
 
         Next _segmentIndex
 
-        ProgressReporter.DoEvents2()
+        ProgressReporter.DoEvents()
     End Sub
 
 
@@ -194,7 +194,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
 
 
                 If (_segmentIndex Mod 1000) = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(_segmentIndex))
                 End If
 
@@ -223,7 +223,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
 
             Next
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
         Next
 

@@ -26,7 +26,7 @@ Namespace Reporting
             HeadKind.TitleRuler = _rulers(6)
             Call ReportPrinter.WriteTitleBlock(HeadKind)
             Call ReportPrinter.ApplyTabStops(_rulers(1), HeadKind)
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
             Call ReportPrinter.ApplyFormatting(HeadKind, 1, 1)
             HeadKind.FirstSectionTitle = 1
 
@@ -94,7 +94,7 @@ Namespace Reporting
             ' method.
             Call ReportPrinter.WriteCells(Caption, 0, LowerLimit2, StepIndex, Maximum, StepIndex, HeadKind)
             Call ReportPrinter.WriteBlankLine(HeadKind)
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
 
             Call ReportPrinter.ApplyTabStops(_rulers(11), HeadKind)
             Call ReportPrinter.ApplyFormatting(HeadKind, 1, 1)

@@ -11,7 +11,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
 		ReportPrinter.WriteTitleBlock(HeadKind)
 		ReportPrinter.ApplyTabStops(_rulers(1), HeadKind)
 		ReportSettings.PageLayout.OutputWidth = 12
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		ReportPrinter.ApplyFormatting(HeadKind, 1, 1)
 		HeadKind.FirstSectionTitle = 1
 		ReportPrinter.WriteSection(_messages(139) & Description, _messages(139) & Description, 0, HeadKind)
@@ -149,7 +149,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
             Axial = 0.0#
             Shear = 0.0#
         End If
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 		' The total row shows capcount in both count columns and fixed shares of 100 and 0, not
 		' sums of the rows above. Only the last column carries the summed statistic.
 		ReDim Values(9)

@@ -175,7 +175,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
                     ' Every 1000 points the message queue is pumped and progress is written, so
                     ' the notes pane keeps updating on long series.
                     If (_segmentIndex Mod 1000) = 0 Then
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                         NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & _segmentIndex)
                     End If
                     ' Segment numbers are matched by absolute value, so a negative segment number
@@ -230,7 +230,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
                         End If
                     End If
                 Next
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
         Next
     End Sub

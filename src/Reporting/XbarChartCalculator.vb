@@ -347,7 +347,7 @@ Namespace Reporting
             _parameters.MaWidth = CInt(MathHelper.ReadDouble(_resultRows(18).ThisPart(0)))
             _parameters.ShowEwmaR = CInt(_resultRows(52).ThisPart(0))
             _parameters.Ewma = MathHelper.ReadDouble(_resultRows(17).ThisPart(0))
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
 
             If _parameters.ShowEwmaXbar <> 0 Or _parameters.ShowEwmaR <> 0 Then
                 ' The divisor λ/(2−λ) is the EWMA variance factor; λ = 0.2 gives 0.2 / 1.8 ≈
@@ -437,7 +437,7 @@ Namespace Reporting
 
             Call CellWriter.ParseColumnList(1, _resultRows(56).ThisPart(0), ElementTypes, Connectivity)
             Call CellWriter.ParseColumnList(2, _resultRows(57).ThisPart(0), ElementTypes, Connectivity)
-            Call ProgressReporter.DoEvents2()
+            Call ProgressReporter.DoEvents()
 
             Sites = SpecParser.ReadFirstValue(0, _resultRows(56).ThisPart(0))
             Tally = SpecParser.ReadFirstValue(0, _resultRows(57).ThisPart(0))
@@ -524,7 +524,7 @@ Namespace Reporting
                     PrintWidth = Decimals
                 End If
 
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
             Next _rawIndex
 
             ' For single-column input, the row count is reset to the subgroup variable's count, or

@@ -40,7 +40,7 @@ Partial Friend NotInheritable Class ZinbReportWriter
 
 				Report.TitleRuler = _rulers(1)
 				Call ReportPrinter.WriteTitleBlock(Report)
-				Call ProgressReporter.DoEvents2()
+				Call ProgressReporter.DoEvents()
 
 				Call ReportPrinter.ApplyTabStops(_rulers(1), Report)
 

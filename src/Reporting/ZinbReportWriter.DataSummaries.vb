@@ -67,7 +67,7 @@ Namespace Reporting
                     ' The note and progress update come on every 20th source row, and rows
                     ' rejected by the filter are counted too.
                     If rowNo Mod 20 = 0 Then
-                        Call ProgressReporter.DoEvents2()
+                        Call ProgressReporter.DoEvents()
                         Call NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(920181) & rowNo)
                     End If
 
@@ -380,7 +380,7 @@ Namespace Reporting
 
                 Next rowNo
 
-                Call ProgressReporter.DoEvents2()
+                Call ProgressReporter.DoEvents()
 
                 ' A positive SumWeights means at least one counted row with Epsilon > 0 and Upper
                 ' > 0. That makes SumT positive for the divisions below.

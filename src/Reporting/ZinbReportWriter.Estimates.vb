@@ -29,13 +29,13 @@ Partial Friend NotInheritable Class ZinbReportWriter
 		For Row = 1 To d.Mdl(0).NumRows.Total
 
 			' Pumping the message loop every tenth row keeps the form responsive on long tables.
-			If (Row Mod 10) = 0 Then ProgressReporter.DoEvents2()
+			If (Row Mod 10) = 0 Then ProgressReporter.DoEvents()
 
 			' A zero line count marks the start of a page, so the title block and headings are
 			' written again.
 			If _linesOnPage = 0 Then
 				Report.TitleRuler = _rulers(9)
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				ReportPrinter.WriteTitleBlock(Report)
 
 				HC = New Integer() {0, 1, 1, 1, 1, 1, 1, 1, 1}
@@ -149,11 +149,11 @@ Partial Friend NotInheritable Class ZinbReportWriter
 		Next
 
 		For Row = 1 To d.Mdl(0).NumRows.Total
-			If (Row Mod 10) = 0 Then ProgressReporter.DoEvents2()
+			If (Row Mod 10) = 0 Then ProgressReporter.DoEvents()
 
 			If _linesOnPage = 0 Then
 				Report.TitleRuler = _rulers(9)
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				ReportPrinter.WriteTitleBlock(Report)
 
 				ReportPrinter.ApplyTabStops(_rulers(9), Report)

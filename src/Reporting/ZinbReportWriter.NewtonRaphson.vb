@@ -75,7 +75,7 @@ Namespace Reporting
 				For i = 0 To SubR.NumActiveXs
 					SubR.Beta(i) = SubR.BetaNew(i)
 				Next
-				ProgressReporter.DoEvents2()
+				ProgressReporter.DoEvents()
 				Cnt = 0
 
 				' Initialize everything to zero

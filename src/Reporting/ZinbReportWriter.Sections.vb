@@ -96,7 +96,7 @@ Partial Friend NotInheritable Class ZinbReportWriter
         ReportSettings.PageLayout.OutputWidth = 4 + d.Mdl(0).NumRows.Total
         _linesOnPage = 0
         For row As Integer = 1 To d.Mdl(0).NumRows.Total
-            If (row Mod 10) = 0 Then ProgressReporter.DoEvents2()
+            If (row Mod 10) = 0 Then ProgressReporter.DoEvents()
             If _linesOnPage = 0 Then
                 OpenSection(8, _labels(8), _rulers(9))
                 ReportPrinter.ApplyFormatting(Report, 1, 1)

@@ -33,7 +33,7 @@ Namespace Reporting
                     'Write the section title and paragraph text report
                     Report.TitleRuler = _rulers(1)
                     ReportPrinter.WriteTitleBlock(Report)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     ReportPrinter.ApplyTabStops(_rulers(1), Report)
 
                     'Create the table's report definition and writes the table column
@@ -187,7 +187,7 @@ Namespace Reporting
                     'Write the section title and paragraph text report
                     Report.TitleRuler = _rulers(1)
                     ReportPrinter.WriteTitleBlock(Report)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     ReportPrinter.ApplyTabStops(_rulers(1), Report)
 
                     'Create the table's report definition and writes the table column

@@ -32,7 +32,7 @@ Partial Friend NotInheritable Class ZinbReportWriter
 
                 ReportPrinter.WriteTitleBlock(Report)
 
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
 
                 ReportPrinter.ApplyTabStops(_rulers(1), Report)
                 ReportPrinter.ApplyFormatting(Report, 1, 1)

@@ -167,7 +167,7 @@ Partial Friend NotInheritable Class ZinbReportWriter
 			GoTo ShowFormError
 		End If
 
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 		'*** Output Title information ***
 		ReportPrinter.ResetDocument(Report)
@@ -179,7 +179,7 @@ Partial Friend NotInheritable Class ZinbReportWriter
 			_outputRowCount = 0
 		End If
 		LoadReferenceData()
-		ProgressReporter.DoEvents2()
+		ProgressReporter.DoEvents()
 
 		'*** Output Model information ***
 		NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(852774))
@@ -243,7 +243,7 @@ Partial Friend NotInheritable Class ZinbReportWriter
 																 & i_index.ToString)
 				' When the model has an intercept, term 1 gets a progress note but no plot.
 				If Not (ref_est.Mdl(0).Intercept <> 0 And i_index = 1) Then
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					BuildPlot(ref_est, ref_model, i_index, 6, 178, 179, 14)
 				End If
 			Next i_index
@@ -251,7 +251,7 @@ Partial Friend NotInheritable Class ZinbReportWriter
 				NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(1341093) _
 																 & i_index.ToString)
 				If Not (ref_est.Mdl(1).Intercept <> 0 And i_index = 1) Then
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					BuildPlot(ref_est, ref_model, i_index, 7, 178, 179, 14)
 				End If
 			Next i_index
@@ -278,7 +278,7 @@ Partial Friend NotInheritable Class ZinbReportWriter
 																 & i8_index.ToString)
 
 				If Not (ref_est.Mdl(0).Intercept <> 0 And i8_index = 1) Then
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					BuildPlot(ref_est, ref_model, i8_index, 5, 255, 256, 14)
 				End If
 			Next i8_index
@@ -289,7 +289,7 @@ Partial Friend NotInheritable Class ZinbReportWriter
 																 & i9_index.ToString)
 
 				If Not (ref_est.Mdl(1).Intercept <> 0 And i9_index = 1) Then
-					ProgressReporter.DoEvents2()
+					ProgressReporter.DoEvents()
 					BuildPlot(ref_est, ref_model, i9_index, 8, 255, 256, 14)
 				End If
 			Next i9_index
