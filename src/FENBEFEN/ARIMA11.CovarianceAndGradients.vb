@@ -200,7 +200,7 @@ Partial Public NotInheritable Class ARIMA11
                 Reporting.ReportPrinter.ApplyTabStops(_rulers(1), ReportWriterRange)
 
                 Reporting.ReportPrinter.ApplyFormatting(ReportWriterRange, 1, 1)
-                Reporting.ReportPrinter.WriteTitle2(_labels(2), 0, ReportWriterRange)
+                Reporting.ReportPrinter.WriteSectionTitle(_labels(2), 0, ReportWriterRange)
                 ReDim _extraValues(4)
                 ' At most four parameter names fit the header; slots past ParamCount are left
                 ' empty.

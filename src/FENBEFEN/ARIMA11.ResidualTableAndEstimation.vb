@@ -12,7 +12,7 @@ Partial Public NotInheritable Class ARIMA11
 				ReportPrinter.WriteTitleBlock(ReportWriterRange)
 				ReportPrinter.ApplyTabStops(_rulers(1), ReportWriterRange)
 				ReportPrinter.ApplyFormatting(ReportWriterRange, 1, 1)
-				ReportPrinter.WriteTitle2(StringTable.GetString(908097) & ModelLabel2, 0, ReportWriterRange)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(908097) & ModelLabel2, 0, ReportWriterRange)
 				ReportPrinter.AddSectionEntry(124, 59, RulerWidth, SectionList)
 				ReportPrinter.ApplyFormatting(ReportWriterRange, 0, 0)
 				ReportPrinter.ApplyTabStops(_rulers(2), ReportWriterRange)

@@ -32,7 +32,7 @@ Partial Public NotInheritable Class ARIMA11
                 ReportPrinter.WriteTitleBlock(ReportWriterRange)
                 ReportPrinter.ApplyTabStops(_rulers(1), ReportWriterRange)
                 ReportPrinter.ApplyFormatting(ReportWriterRange, 1, 1)
-                ReportPrinter.WriteTitle2(ModelLabel2, 0, ReportWriterRange)
+                ReportPrinter.WriteSectionTitle(ModelLabel2, 0, ReportWriterRange)
                 ' Label 29 is the one title of the class's own block, beside the forecast plot's
                 ' (30), that no other section takes.
                 ReportPrinter.AddSectionEntry(124, 29, RulerWidth, SectionList)

@@ -228,7 +228,7 @@ Partial Public NotInheritable Class ARIMA11
         Call ReportPrinter.ApplyFormatting(ReportWriterRange, 1, 1)
         ReportWriterRange.FirstSectionTitle = 1
 
-        Call ReportPrinter.WriteTitle2(StringTable.GetString(908030) & ModelLabel2, 0, ReportWriterRange)
+        Call ReportPrinter.WriteSectionTitle(StringTable.GetString(908030) & ModelLabel2, 0, ReportWriterRange)
         Call ReportPrinter.AddSectionEntry(124, 57, RulerWidth, SectionList)
         Call ReportPrinter.ApplyFormatting(ReportWriterRange, 0, 0)
 

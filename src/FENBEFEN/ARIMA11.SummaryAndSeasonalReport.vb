@@ -10,7 +10,7 @@ Namespace FENBEFEN
             ReportPrinter.ApplyTabStops(_rulers(1), ReportWriterRange)
             ReportPrinter.ApplyFormatting(ReportWriterRange, 1, 1)
             ReportWriterRange.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(_labels(5), 0, ReportWriterRange)
+            ReportPrinter.WriteSectionTitle(_labels(5), 0, ReportWriterRange)
             ReportPrinter.AddSectionEntry(124, 5, RulerWidth, SectionList)
             ReportPrinter.ApplyFormatting(ReportWriterRange, 0, 0)
             ReportPrinter.ApplyTabStops(_rulers(9), ReportWriterRange)
@@ -108,7 +108,7 @@ Namespace FENBEFEN
             ReportPrinter.ApplyTabStops(_rulers(1), ReportWriterRange)
             ReportPrinter.ApplyFormatting(ReportWriterRange, 1, 1)
             ReportWriterRange.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(811815), 0, ReportWriterRange)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(811815), 0, ReportWriterRange)
             ReportPrinter.AddSectionEntry(124, 8, RulerWidth, SectionList)
             ReportPrinter.ApplyFormatting(ReportWriterRange, 0, 0)
             ReportPrinter.ApplyTabStops(_rulers(8), ReportWriterRange)

@@ -454,12 +454,12 @@ ShowError:
                     ReportPrinter.ApplyFormatting(ReportSection, 1, 1)
                     Select Case Response
                         Case 0
-                            ReportPrinter.WriteTitle2(StringTable.GetString(910726), 0, ReportSection)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(910726), 0, ReportSection)
                             ReportPrinter.WriteBlankLine(ReportSection)
                             ReportPrinter.WriteCells(StringTable.GetString(556896), 0, StringTable.GetString(910807), 0, StringTable.GetString(893770), 0, ReportSection)
                             ReportPrinter.WriteCells(StringTable.GetString(910824), 0, StringTable.GetString(910837), 0, StringTable.GetString(846519), 0, ReportSection)
                         Case 1
-                            ReportPrinter.WriteTitle2(StringTable.GetString(910846), 0, ReportSection)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(910846), 0, ReportSection)
                             ReportPrinter.WriteBlankLine(ReportSection)
                             ReportPrinter.WriteCells(StringTable.GetString(556896), 0, StringTable.GetString(910807), 0, StringTable.GetString(893770), 0, ReportSection)
                             ReportPrinter.WriteCells(StringTable.GetString(910824), 0, StringTable.GetString(910837), 0, StringTable.GetString(846519), 0, ReportSection)
@@ -524,12 +524,12 @@ ShowError:
                     ReportPrinter.ApplyFormatting(ReportSection, 1, 1)
                     Select Case Response
                         Case 0
-                            ReportPrinter.WriteTitle2(StringTable.GetString(911014), 0, ReportSection)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(911014), 0, ReportSection)
                             ReportPrinter.WriteBlankLine(ReportSection)
                             ReportPrinter.WriteCells(StringTable.GetString(893770), 0, StringTable.GetString(910807), 0, StringTable.GetString(893770), 0, ReportSection)
                             ReportPrinter.WriteCells(StringTable.GetString(910837), 0, StringTable.GetString(910824), 0, StringTable.GetString(846519), 0, ReportSection)
                         Case 1
-                            ReportPrinter.WriteTitle2(StringTable.GetString(911101), 0, ReportSection)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(911101), 0, ReportSection)
                             ReportPrinter.WriteBlankLine(ReportSection)
                             ReportPrinter.WriteCells(StringTable.GetString(893770), 0, StringTable.GetString(910807), 0, StringTable.GetString(893770), 0, ReportSection)
                             ReportPrinter.WriteCells(StringTable.GetString(910837), 0, StringTable.GetString(910824), 0, StringTable.GetString(846519), 0, ReportSection)

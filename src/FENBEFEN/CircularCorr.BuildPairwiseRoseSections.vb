@@ -32,7 +32,7 @@ Partial Public NotInheritable Class CircularCorr
 
 					Call ReportPrinter.WriteTitleBlock(_headerSettings)
 					Call ReportPrinter.ApplyFormatting(_headerSettings, 1, 1)
-					Call ReportPrinter.WriteTitle2(StringTable.GetString(938807), 0, _headerSettings)
+					Call ReportPrinter.WriteSectionTitle(StringTable.GetString(938807), 0, _headerSettings)
 					Call ReportPrinter.WriteBlankLine(_headerSettings)
 
 					Call ReportPrinter.SetRulerSevenTabStops(_rulers(2), 8L, 0.5, 1.7, 3.4, 4.3, 5, 5.2, 6.1, 6.8, 0, 0, 1, 1, 1, 1, 1, 1)

@@ -23,7 +23,7 @@ Partial Public NotInheritable Class CircularCorr
 					ReportPrinter.WriteTitleBlock(_headerSettings)
 
 					ReportPrinter.ApplyFormatting(_headerSettings, 1, 1)
-					ReportPrinter.WriteTitle2(StringTable.GetString(936012) & _roseSettings.HeadingVar, 0, _headerSettings)
+					ReportPrinter.WriteSectionTitle(StringTable.GetString(936012) & _roseSettings.HeadingVar, 0, _headerSettings)
 
 					' Set the columns and alignments
 					ReportPrinter.SetRulerSevenTabStops(_rulers(2), 8, 0.5, 1.8, 2.8, 3.8, 4.8, 5.8, 6.8, 7.0, 0, 1, 1, 1, 1, 1, 1, 1)

@@ -17,7 +17,7 @@ Partial Public NotInheritable Class CircularCorr
                 ReportSettings.PageLayout.OutputWidth = 6 + _roseSettings.NumGroups + (_roseSettings.ShowNotes * 5)
                 ReportPrinter.WriteTitleBlock(_headerSettings)
                 ReportPrinter.ApplyFormatting(_headerSettings, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(936280) & _roseSettings.HeadingVar, 0, _headerSettings)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(936280) & _roseSettings.HeadingVar, 0, _headerSettings)
                 ReportPrinter.WriteBlankLine(_headerSettings)
                 ' Eight tab stops give the eight columns filled by every WriteRow below.
                 ReportPrinter.SetRulerSevenTabStops(_rulers(2), 8, 0.5, 1.8, 2.7, 3.6, 4.6, 5.4, 6.3, 7.2, 0, 1, 1, 1, 1, 1, 1, 1)

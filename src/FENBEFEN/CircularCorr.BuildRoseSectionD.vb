@@ -18,7 +18,7 @@ Partial Public NotInheritable Class CircularCorr
                 Call ReportPrinter.ApplyFormatting(_headerSettings, 1, 1)
 
                 'Output the title along with the variable names.
-                Call ReportPrinter.WriteTitle2(StringTable.GetString(937183) & _roseSettings.HeadingVar, 0, _headerSettings)
+                Call ReportPrinter.WriteSectionTitle(StringTable.GetString(937183) & _roseSettings.HeadingVar, 0, _headerSettings)
 
                 Call ReportPrinter.WriteBlankLine(_headerSettings)
 

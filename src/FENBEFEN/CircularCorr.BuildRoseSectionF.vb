@@ -19,7 +19,7 @@ Partial Public NotInheritable Class CircularCorr
                 ReportSettings.PageLayout.OutputWidth = 6 + _roseSettings.NumGroups + 3 * _roseSettings.ShowNotes
                 Call ReportPrinter.WriteTitleBlock(_headerSettings)
                 Call ReportPrinter.ApplyFormatting(_headerSettings, 1, 1)
-                Call ReportPrinter.WriteTitle2(StringTable.GetString(938532) & _roseSettings.HeadingVar, 0, _headerSettings)
+                Call ReportPrinter.WriteSectionTitle(StringTable.GetString(938532) & _roseSettings.HeadingVar, 0, _headerSettings)
                 Call ReportPrinter.SetRulerTenTabStops(_rulers(2), 11, 0.5, 1.8, 2.5, 3.2, 3.9, 4.6, 5.3, 6.0, 6.7, 7.4, 7.8, 0, 1, 1, 1, 1, 1, 1, 1, 1, 1, 1)
                 Call ReportPrinter.ApplyTabStops(_rulers(2), _headerSettings)
                 Call ReportPrinter.WriteBlankLine(_headerSettings)

@@ -17,7 +17,7 @@ Partial Public NotInheritable Class CircularCorr
                 ReportSettings.PageLayout.OutputWidth = 6 + _roseSettings.NumGroups + _roseSettings.ShowNotes * 8
                 ReportPrinter.WriteTitleBlock(_headerSettings)
                 ReportPrinter.ApplyFormatting(_headerSettings, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(939210) & _roseSettings.HeadingVar, 0, _headerSettings)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(939210) & _roseSettings.HeadingVar, 0, _headerSettings)
                 ReportPrinter.SetRulerSevenTabStops(_rulers(2), 8, 0.5, 1.8, 2.7, 3.5, 4.3, 5.2, 6, 7, 0, 1, 1, 1, 1, 1, 1, 1)
                 ReportPrinter.ApplyTabStops(_rulers(2), _headerSettings)
                 ' Four header lines are written, and only the last one carries the group heading.

@@ -42,7 +42,7 @@ Partial Public NotInheritable Class GeoRegCode
 
 510:            Reporting.ReportPrinter.ApplyFormatting(Report, 1, 1)
 
-511:            Reporting.ReportPrinter.WriteTitle2(Reporting.StringTable.GetString(584027), 0, Report)
+511:            Reporting.ReportPrinter.WriteSectionTitle(Reporting.StringTable.GetString(584027), 0, Report)
 
 512:            Reporting.ReportPrinter.WriteBlankLine(Report)
 
@@ -138,7 +138,7 @@ Private Sub WriteLikelihoodSection(ByRef Rs As GeoRegSumType, ByRef Md As GeoSub
 200: Reporting.ReportPrinter.ApplyTabStops(Rulers(1), Report)
 300: Reporting.ReportPrinter.ApplyFormatting(Report, 1, 1)
 310: Report.FirstSectionTitle = 1
-320: Reporting.ReportPrinter.WriteTitle2(Reporting.StringTable.GetString(601858), 0, Report)
+320: Reporting.ReportPrinter.WriteSectionTitle(Reporting.StringTable.GetString(601858), 0, Report)
 322: Reporting.ReportPrinter.WriteBlankLine(Report)
 350: Reporting.ReportPrinter.ApplyTabStops(Rulers(4), Report)
 370: Reporting.ReportPrinter.WriteRow("", 0, Reporting.StringTable.GetString(584088), 0, Reporting.StringTable.GetString(340974), 0, Reporting.StringTable.GetString(843027), 0, "", 0, "", 0, Reporting.StringTable.GetString(824216), 0, Report)

@@ -38,7 +38,7 @@ Partial Public NotInheritable Class GeoRegCode
                 ReportPrinter.ApplyRulerPreset(0, Added, TermRuler)
                 ReportPrinter.ApplyTabStops(TermRuler, Report)
                 ReportPrinter.ApplyFormatting(Report, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(867053), 0, Report)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(867053), 0, Report)
                 ReportPrinter.ApplyFormatting(Report, 1, 1)
                 ReportPrinter.Invoke(StringTable.GetString(553478), 0, StringTable.GetString(119935), 0, StringTable.GetString(912675), 0, _
                     StringTable.GetString(1072803), 0, StringTable.GetString(1072820), 0, Report)
@@ -137,7 +137,7 @@ Partial Public NotInheritable Class GeoRegCode
                 ProgressReporter.DoEvents()
                 ReportPrinter.ApplyTabStops(Rulers(1), Report)
                 ReportPrinter.ApplyFormatting(Report, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(867185), 0, Report)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(867185), 0, Report)
                 ReportPrinter.WriteBlankLine(Report)
 
                 ReportPrinter.ApplyTabStops(Rulers(10), Report)

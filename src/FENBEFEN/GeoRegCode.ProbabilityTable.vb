@@ -57,7 +57,7 @@ Partial Public NotInheritable Class GeoRegCode
                 ReportPrinter.ApplyTabStops(Rulers(9), Report)
                 ReportPrinter.ApplyFormatting(Report, 1, 1)
 
-                ReportPrinter.WriteTitle2(StringTable.GetString(1072047) & ValueFormatter.FormatValue(TempB.Exposure, Formats(7)), 0, Report)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(1072047) & ValueFormatter.FormatValue(TempB.Exposure, Formats(7)), 0, Report)
 
                 ReportPrinter.WriteBlankLine(Report)
 
@@ -213,7 +213,7 @@ Partial Public NotInheritable Class GeoRegCode
                 ReportPrinter.WriteTitleBlock(Report)
                 ReportPrinter.ApplyTabStops(Rulers(9), Report)
                 ReportPrinter.ApplyFormatting(Report, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(960361), 0, Report)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(960361), 0, Report)
 
                 ReportPrinter.WriteBlankLine(Report)
 

@@ -30,7 +30,7 @@ Partial Public NotInheritable Class GeoRegCode
                 Call ProgressReporter.DoEvents()
                 Call ReportPrinter.ApplyTabStops(Rulers(1), Report)
                 Call ReportPrinter.ApplyFormatting(Report, 1, 1)
-                Call ReportPrinter.WriteTitle2(StringTable.GetString(1072424), 0, Report)
+                Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1072424), 0, Report)
                 Call ReportPrinter.WriteBlankLine(Report)
 
                 ReDim JLImp(8)
@@ -125,7 +125,7 @@ Partial Public NotInheritable Class GeoRegCode
 
                 Call ReportPrinter.ApplyTabStops(Rulers(13), Report)
                 Call ReportPrinter.ApplyFormatting(Report, 1, 1)
-                Call ReportPrinter.WriteTitle2(StringTable.GetString(654051), 0, Report)
+                Call ReportPrinter.WriteSectionTitle(StringTable.GetString(654051), 0, Report)
                 Call ReportPrinter.ApplyFormatting(Report, 1, 1)
 
                 Call ReportPrinter.Invoke(StringTable.GetString(553478), 0, StringTable.GetString(119935), 0, StringTable.GetString(913449), 0, StringTable.GetString(950825), 0, StringTable.GetString(894855), 0, Report)

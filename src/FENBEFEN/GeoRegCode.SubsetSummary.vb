@@ -36,7 +36,7 @@ Dim SSPseudoR2 As Double, Temp As Double, Temp2 As Double
 
                 ReportPrinter.ApplyTabStops(Rulers(1), Report)
                 ReportPrinter.ApplyFormatting(Report, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(867281), 0, Report)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(867281), 0, Report)
                 ReportPrinter.WriteBlankLine(Report)
                 ReportPrinter.ApplyTabStops(Rulers(8), Report)
                 ReportPrinter.Invoke(StringTable.GetString(840588), 0, StringTable.GetString(843027), 0, StringTable.GetString(1073079), 0, "", 0, "", 0, Report)
@@ -112,7 +112,7 @@ Private Sub WriteEquation( _
         ReportPrinter.WriteTitleBlock(Report)
         ReportPrinter.ApplyTabStops(Rulers(1), Report)
         ReportPrinter.ApplyFormatting(Report, 1, 1)
-        ReportPrinter.WriteTitle2(StringTable.GetString(1071731), 0, Report)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(1071731), 0, Report)
         ReportPrinter.WriteBlankLine(Report)
         ReportPrinter.ApplyFormatting(Report, 0, 0)
         ReportPrinter.WriteCells(SSi.Model.VLab(SSi.YPos) & StringTable.GetString(512827), 0, Report)

@@ -627,7 +627,7 @@ L2:
 
                     Select Case objectiveType
                         Case 0
-                            ReportPrinter.WriteTitle2(StringTable.GetString(1116242), 0, ReportSection)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(1116242), 0, ReportSection)
                             ReportPrinter.WriteBlankLine(ReportSection)
                             ReportPrinter.Invoke(StringTable.GetString(913449), 0, StringTable.GetString(1116329),
                             0, StringTable.GetString(1116352), 0, headers(0, 1), 0, headers(0, 2), 0,
@@ -639,7 +639,7 @@ L2:
                             0, StringTable.GetString(81888), 0, headers(2, 1), 0, headers(2, 2), 0,
                             ReportSection)
                         Case 1
-                            ReportPrinter.WriteTitle2(StringTable.GetString(1116405), 0, ReportSection)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(1116405), 0, ReportSection)
                             ReportPrinter.WriteBlankLine(ReportSection)
                             ReportPrinter.Invoke(StringTable.GetString(913449), 0, StringTable.GetString(1116329),
                             0, StringTable.GetString(1116352), 0, headers(0, 1), 0, headers(0, 2), 0,
@@ -741,9 +741,9 @@ L2:
 
                         Select Case objectiveType
                             Case 0
-                                ReportPrinter.WriteTitle2(StringTable.GetString(1116610), 0, ReportSection)
+                                ReportPrinter.WriteSectionTitle(StringTable.GetString(1116610), 0, ReportSection)
                             Case 1
-                                ReportPrinter.WriteTitle2(StringTable.GetString(1116733), 0, ReportSection)
+                                ReportPrinter.WriteSectionTitle(StringTable.GetString(1116733), 0, ReportSection)
                         End Select
                         ReportPrinter.WriteBlankLine(ReportSection)
 

@@ -616,7 +616,7 @@ gProb_Cont:
                 ReportPrinter.ApplyFormatting(ReportSection, 1, 1)
                 Select Case ObjType
                     Case 0
-                        ReportPrinter.WriteTitle2(StringTable.GetString(1116242), 0, ReportSection)
+                        ReportPrinter.WriteSectionTitle(StringTable.GetString(1116242), 0, ReportSection)
                         ReportPrinter.WriteBlankLine(ReportSection)  'THIS STARTS THE TEXT AT THE LEFT MARGIN
                         'OBJECTIVE FUNCTION
 
@@ -624,7 +624,7 @@ gProb_Cont:
                         ReportPrinter.WriteCells(StringTable.GetString(913449), 0, StringTable.GetString(893770), 0, StringTable.GetString(1116367), 0, StringTable.GetString(1116390), 0, ReportSection)
                         ReportPrinter.WriteCells(StringTable.GetString(340341), 0, StringTable.GetString(487539), 0, StringTable.GetString(821983), 0, StringTable.GetString(81888), 0, ReportSection)
                     Case 1
-                        ReportPrinter.WriteTitle2(StringTable.GetString(1116405), 0, ReportSection)
+                        ReportPrinter.WriteSectionTitle(StringTable.GetString(1116405), 0, ReportSection)
                         ReportPrinter.WriteBlankLine(ReportSection)  'THIS STARTS THE TEXT AT THE LEFT MARGIN
                         'OBJECTIVE FUNCTION
 
@@ -705,9 +705,9 @@ gProb_Cont:
 
                     Select Case ObjType
                         Case 0
-                            ReportPrinter.WriteTitle2(StringTable.GetString(1130196), 0, ReportSection)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(1130196), 0, ReportSection)
                         Case 1
-                            ReportPrinter.WriteTitle2(StringTable.GetString(1130287), 0, ReportSection)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(1130287), 0, ReportSection)
                     End Select
                     ReportPrinter.WriteBlankLine(ReportSection)  'THIS STARTS THE TEXT AT THE LEFT MARGIN
 

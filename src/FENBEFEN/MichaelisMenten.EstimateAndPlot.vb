@@ -31,7 +31,7 @@ Partial Public NotInheritable Class MichaelisMenten
 				Else
 					S = StringTable.GetString(929069) & FPT.GVarName & StringTable.GetString(567839) & CG(IOrdr).GroupLabel
 				End If
-				ReportPrinter.WriteTitle2(CObj(S), 0, Ttype)
+				ReportPrinter.WriteSectionTitle(CObj(S), 0, Ttype)
 				ReportPrinter.WriteBlankLine(Ttype)
 
 				ReportPrinter.SetRulerSixTabStops(CsetRuler(2), 7, 0.5#, 3.1#, 3.2#, 5.35#, 6.7#, 6.75#, 7.0#, 0, 1, 0, 1, 1, 1, 1)

@@ -523,7 +523,7 @@ Namespace FENBEFEN
 
                                 ' The section title is written only above the first block.
                                 If I = 1 Then
-                                    Call ReportPrinter.WriteTitle2(StringTable.GetString(927887), 0, H)
+                                    Call ReportPrinter.WriteSectionTitle(StringTable.GetString(927887), 0, H)
                                     Call ReportPrinter.WriteBlankLine(H)
                                 End If
 
@@ -677,7 +677,7 @@ Namespace FENBEFEN
                             Call ReportPrinter.WriteTitleBlock(H)
                             Call ReportPrinter.ApplyTabStops(RH(1), H)
                             Call ReportPrinter.ApplyFormatting(H, 1, 1)
-                            Call ReportPrinter.WriteTitle2(StringTable.GetString(928065), 0, H)
+                            Call ReportPrinter.WriteSectionTitle(StringTable.GetString(928065), 0, H)
                             Call ReportPrinter.WriteBlankLine(H)
 
                             Call ReportPrinter.SetRulerSixTabStops(RH(2), 7, 0.5, 2.0, 2.4, 3.0, 3.6, 4.9, 6.2, 0, 1, 1, 1, 1, 1, 1)
@@ -781,7 +781,7 @@ Namespace FENBEFEN
 
                     Call ReportPrinter.ApplyFormatting(H, 1, 1)
                     H.FirstSectionTitle = 1
-                    Call ReportPrinter.WriteTitle2(StringTable.GetString(928134), 0, H)
+                    Call ReportPrinter.WriteSectionTitle(StringTable.GetString(928134), 0, H)
                     Call ReportPrinter.WriteBlankLine(H)
                     Call ReportPrinter.SetRulerSixTabStops(RH(2), 7, 0.5, 2.0, 3.3, 4.1, 5.0, 6.3, 7.0, 0, 1, 1, 1, 1, 1, 1)
                     Call ReportPrinter.ApplyTabStops(RH(2), H)
@@ -833,7 +833,7 @@ Namespace FENBEFEN
                                 Call ReportPrinter.ApplyTabStops(RH(1), H)
                                 Call ReportPrinter.ApplyFormatting(H, 1, 1)
 
-                                Call ReportPrinter.WriteTitle2(StringTable.GetString(928222), 0, H)
+                                Call ReportPrinter.WriteSectionTitle(StringTable.GetString(928222), 0, H)
 
                                 Call ReportPrinter.SetRulerSixTabStops(RH(2), 7, 0.5, 2.3, 3.3, 4.5, 5.0, 6.3, 7.0, 0, 1, 1, 1, 1, 1, 1)
                                 Call ReportPrinter.ApplyTabStops(RH(2), H)
@@ -977,7 +977,7 @@ Namespace FENBEFEN
                                     Call ReportPrinter.ApplyTabStops(RH(1), H)
                                     Call ReportPrinter.ApplyFormatting(H, 1, 1)
 
-                                    Call ReportPrinter.WriteTitle2(StringTable.GetString(928988), 0, H)
+                                    Call ReportPrinter.WriteSectionTitle(StringTable.GetString(928988), 0, H)
                                     Call ReportPrinter.WriteBlankLine(H)
 
                                     Call ReportPrinter.SetRulerSixTabStops(RH(2), 7, 0.5, 2.1, 3.3, 4.4, 5.0, 6.3, 7.0, 0, 1, 1, 1, 1, 1, 1)

@@ -129,7 +129,7 @@ Partial Public NotInheritable Class Prop2Inference2014
 			ReportPrinter.WriteTitleBlock(_heModel)
 			ReportPrinter.ApplyTabStops(_rulers(1), _heModel)
 			ReportPrinter.ApplyFormatting(_heModel, 1, 1)
-			ReportPrinter.WriteTitle2(StringTable.GetString(730718), 0, _heModel)
+			ReportPrinter.WriteSectionTitle(StringTable.GetString(730718), 0, _heModel)
 			ReportPrinter.WriteBlankLine(_heModel)
 
 			ReportPrinter.SetRulerSixTabStops(_rulers(3), 7L, 0.5, 3.0, 3.5, 4.5, 5.5, 6.5, 7.5, 0, 0, 0, 0, 0, 0, 0)

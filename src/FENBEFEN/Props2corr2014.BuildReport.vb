@@ -36,7 +36,7 @@ Partial Public NotInheritable Class Props2corr2014
                     ReportPrinter.ApplyFormatting(_document, 1, 1)
 
                     _document.FirstSectionTitle = 1
-                    ReportPrinter.WriteTitle2(StringTable.GetString(1194416), 0, _document)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(1194416), 0, _document)
                     ReportPrinter.ApplyFormatting(_document, 0, 0)
                     ' Mode 0 builds the hypothesis line from SixthStat.Label, while the other two
                     ' families use SeventhStat.Label.
@@ -166,13 +166,13 @@ Partial Public NotInheritable Class Props2corr2014
                     ' but the hypothesis line and headers still follow.
                     Select Case _titleCode
                         Case 339
-                            ReportPrinter.WriteTitle2(StringTable.GetString(1194880), 0, _document)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(1194880), 0, _document)
                         Case 351
-                            ReportPrinter.WriteTitle2(StringTable.GetString(1195001), 0, _document)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(1195001), 0, _document)
                         Case 349
-                            ReportPrinter.WriteTitle2(StringTable.GetString(1195112), 0, _document)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(1195112), 0, _document)
                         Case 350
-                            ReportPrinter.WriteTitle2(StringTable.GetString(1194880), 0, _document)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(1194880), 0, _document)
                     End Select
                     ReportPrinter.ApplyFormatting(_document, 0, 0)
                     ' Same layout as mode 0, but the title depends on _titleCode and the
@@ -240,13 +240,13 @@ Partial Public NotInheritable Class Props2corr2014
                     _document.FirstSectionTitle = 1
                     Select Case _titleCode
                         Case 339
-                            ReportPrinter.WriteTitle2(StringTable.GetString(1195283), 0, _document)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(1195283), 0, _document)
                         Case 351
-                            ReportPrinter.WriteTitle2(StringTable.GetString(1195404), 0, _document)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(1195404), 0, _document)
                         Case 349
-                            ReportPrinter.WriteTitle2(StringTable.GetString(1195515), 0, _document)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(1195515), 0, _document)
                         Case 350
-                            ReportPrinter.WriteTitle2(StringTable.GetString(1195283), 0, _document)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(1195283), 0, _document)
                     End Select
                     ReportPrinter.ApplyFormatting(_document, 0, 0)
                     ' Mode 1 and this family share the header and row layout but use different

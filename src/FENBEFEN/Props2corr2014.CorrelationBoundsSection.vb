@@ -19,7 +19,7 @@ Partial Public NotInheritable Class Props2corr2014
         ReportPrinter.ApplyTabStops(_rulers(1), _document)
         ReportPrinter.ApplyFormatting(_document, 1, 1)
         _document.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(StringTable.GetString(1197286), 0, _document)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(1197286), 0, _document)
         ReportPrinter.ApplyFormatting(_document, 0, 0)
         ReportPrinter.WriteCells(StringTable.GetString(1195825) & _rangeText & StringTable.GetString(1195834) & _footer, 0, _document)
         ReportPrinter.WriteBlankLine(_document)

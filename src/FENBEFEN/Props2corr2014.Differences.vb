@@ -17,7 +17,7 @@ Partial Public NotInheritable Class Props2corr2014
         ReportPrinter.ApplyTabStops(_rulers(13), _document)
         ReportPrinter.ApplyFormatting(_document, 1, 1)
         _document.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(_cellRow.HeadingText, 0, _document)
+        ReportPrinter.WriteSectionTitle(_cellRow.HeadingText, 0, _document)
         ReportPrinter.ApplyFormatting(_document, 0, 0)
         Dim chosen() As Integer = {_cellRow.OptionFive, _cellRow.OptionSix}
         Dim results() As PrintRecords.StatResult = {_cellRow.EighthStat, _cellRow.NinthStat}

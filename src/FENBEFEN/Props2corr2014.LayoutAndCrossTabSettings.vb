@@ -22,7 +22,7 @@ Partial Public NotInheritable Class Props2corr2014
             ReportPrinter.WriteTitleBlock(_document)
             ReportPrinter.ApplyTabStops(_rulers(1), _document)
             ReportPrinter.ApplyFormatting(_document, 1, 1)
-            ReportPrinter.WriteTitle2(StringTable.GetString(730718), 0, _document)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(730718), 0, _document)
             ReportPrinter.WriteBlankLine(_document)
             ReportPrinter.SetRulerSixTabStops(_rulers(3), 7, 0.5, 3, 3.5, 4.5, 5.5, 6.5, 7.5, 0, 0, 0, 0, 0, 0, 0)
             ReportPrinter.ApplyTabStops(_rulers(3), _document)

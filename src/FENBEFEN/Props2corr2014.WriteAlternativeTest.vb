@@ -27,7 +27,7 @@ Namespace FENBEFEN
             ' switched back to (0, 0) before the hypotheses and again before the data row.
             ReportPrinter.ApplyFormatting(_document, 1, 1)
             _document.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(1196186), 0, _document)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(1196186), 0, _document)
             ReportPrinter.ApplyFormatting(_document, 0, 0)
             ' The hypotheses line quotes the null value twice, once after each fixed text.
             ReportPrinter.WriteCells(StringTable.GetString(1196279) & _cellRow.TwoSidedTest.NullValue & StringTable.GetString(1196304) & _cellRow.TwoSidedTest.NullValue, 0, _document)
@@ -73,13 +73,13 @@ Namespace FENBEFEN
             ' the section is still written.
             Select Case _titleCode
               Case 339
-                ReportPrinter.WriteTitle2(StringTable.GetString(1196464), 0, _document)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(1196464), 0, _document)
               Case 351
-                ReportPrinter.WriteTitle2(StringTable.GetString(1196569), 0, _document)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(1196569), 0, _document)
               Case 349
-                ReportPrinter.WriteTitle2(StringTable.GetString(1196664), 0, _document)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(1196664), 0, _document)
               Case 350
-                ReportPrinter.WriteTitle2(StringTable.GetString(1196464), 0, _document)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(1196464), 0, _document)
             End Select
             ReportPrinter.ApplyFormatting(_document, 0, 0)
             ReportPrinter.WriteCells(StringTable.GetString(1196751) & _cellRow.LowerTailTest.NullValue & StringTable.GetString(1196776) & _cellRow.LowerTailTest.NullValue, 0, _document)
@@ -118,13 +118,13 @@ Namespace FENBEFEN
             ' codes write none.
             Select Case _titleCode
               Case 339
-                ReportPrinter.WriteTitle2(StringTable.GetString(1196811), 0, _document)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(1196811), 0, _document)
               Case 351
-                ReportPrinter.WriteTitle2(StringTable.GetString(1196916), 0, _document)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(1196916), 0, _document)
               Case 349
-                ReportPrinter.WriteTitle2(StringTable.GetString(1197011), 0, _document)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(1197011), 0, _document)
               Case 350
-                ReportPrinter.WriteTitle2(StringTable.GetString(1196811), 0, _document)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(1196811), 0, _document)
             End Select
             ReportPrinter.ApplyFormatting(_document, 0, 0)
             ReportPrinter.WriteCells(StringTable.GetString(1197098) & _cellRow.UpperTailTest.NullValue & StringTable.GetString(1197123) & _cellRow.UpperTailTest.NullValue, 0, _document)

@@ -18,7 +18,7 @@ Partial Public NotInheritable Class Props2corr2014
             ReportPrinter.ApplyTabStops(_rulers(1), _document)
             ReportPrinter.ApplyFormatting(_document, 1, 1)
             _document.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(733629), 0, _document)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(733629), 0, _document)
             ReportPrinter.WriteBlankLine(_document)
             ' The ruler must be preset before its tab stops are applied on the next line. These
             ' widths lay out the heading and data rows that follow.

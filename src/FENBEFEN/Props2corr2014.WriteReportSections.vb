@@ -14,7 +14,7 @@ Partial Public NotInheritable Class Props2corr2014
             ReportPrinter.ApplyTabStops(_rulers(1), _document)
             ReportPrinter.ApplyFormatting(_document, 1, 1)
             _document.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(730853), 0, _document)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(730853), 0, _document)
             ReportPrinter.ApplyFormatting(_document, 1, 1)
             ReportPrinter.WriteBlankLine(_document)
             ' Ten tab widths, totalling 8.3 (0 + 0.5 + 2.2 + five of 0.9 + 0.5 + 0.6). Each

@@ -612,13 +612,13 @@ LabelContinue1:
 
                 Select Case Setup
                     Case 0
-                        ReportPrinter.WriteTitle2(StringTable.GetString(1116242), 0, ReportSection)
+                        ReportPrinter.WriteSectionTitle(StringTable.GetString(1116242), 0, ReportSection)
                         ReportPrinter.WriteBlankLine(ReportSection)
                         ReportPrinter.Invoke(StringTable.GetString(913449), 0, StringTable.GetString(1116329), 0, StringTable.GetString(1116352), 0, RowHeaders(0, 1), 0, RowHeaders(0, 2), 0, ReportSection)
                         ReportPrinter.Invoke(StringTable.GetString(913449), 0, StringTable.GetString(1116367), 0, StringTable.GetString(1116390), 0, RowHeaders(1, 1), 0, RowHeaders(1, 2), 0, ReportSection)
                         ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(821983), 0, StringTable.GetString(81888), 0, RowHeaders(2, 1), 0, RowHeaders(2, 2), 0, ReportSection)
                     Case 1
-                        ReportPrinter.WriteTitle2(StringTable.GetString(1116405), 0, ReportSection)
+                        ReportPrinter.WriteSectionTitle(StringTable.GetString(1116405), 0, ReportSection)
                         ReportPrinter.WriteBlankLine(ReportSection)
                         ReportPrinter.Invoke(StringTable.GetString(913449), 0, StringTable.GetString(1116329), 0, StringTable.GetString(1116352), 0, RowHeaders(0, 1), 0, RowHeaders(0, 2), 0, ReportSection)
                         ReportPrinter.Invoke(StringTable.GetString(913449), 0, StringTable.GetString(1116367), 0, StringTable.GetString(1116390), 0, RowHeaders(1, 1), 0, RowHeaders(1, 2), 0, ReportSection)
@@ -698,9 +698,9 @@ LabelContinue1:
                     ReportPrinter.ApplyFormatting(ReportSection, 1, 1)
                     Select Case Setup
                         Case 0
-                            ReportPrinter.WriteTitle2(StringTable.GetString(1130196), 0, ReportSection)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(1130196), 0, ReportSection)
                         Case 1
-                            ReportPrinter.WriteTitle2(StringTable.GetString(1130287), 0, ReportSection)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(1130287), 0, ReportSection)
                     End Select
                     ReportPrinter.WriteBlankLine(ReportSection)
                     ReportPrinter.WriteCells(StringTable.GetString(915714), 0, StringTable.GetString(198178), 0, StringTable.GetString(1116856), 0, ReportSection)

@@ -72,7 +72,7 @@ Partial Public NotInheritable Class ReferenceIntervals
                 End If
         End Select
 
-        ReportPrinter.WriteTitle2(_footerText, 0, _report)
+        ReportPrinter.WriteSectionTitle(_footerText, 0, _report)
 
         ' The two data set lines use _rulers(5) and plain formatting. The ruler g and formatting
         ' 1, 1 are then restored so the column headings below keep their layout.

@@ -70,7 +70,7 @@ Partial Public NotInheritable Class ReferenceIntervals
                 End If
         End Select
 
-        ReportPrinter.WriteTitle2(_footerText, 0, _report)
+        ReportPrinter.WriteSectionTitle(_footerText, 0, _report)
 
         'Add conditional title information
         If _mode2 = 1 Then

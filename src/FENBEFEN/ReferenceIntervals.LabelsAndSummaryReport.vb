@@ -120,7 +120,7 @@ Partial Public NotInheritable Class ReferenceIntervals
                     _footerText = _footerText & StringTable.GetString(1244782)
                 End If
         End Select
-        Call ReportPrinter.WriteTitle2(_footerText, 0, _report)
+        Call ReportPrinter.WriteSectionTitle(_footerText, 0, _report)
         ' Mode 1 switches to the title ruler and formatting for the two data-set lines, then
         ' restores both before the table headings. Removing the restore would misalign the
         ' headings.

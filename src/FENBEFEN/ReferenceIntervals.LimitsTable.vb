@@ -94,7 +94,7 @@ Partial Public NotInheritable Class ReferenceIntervals
 			End If
 		End If
 		ReportPrinter.ApplyFormatting(_report, 1, 1)
-		ReportPrinter.WriteTitle2(_footerText, 0, _report)
+		ReportPrinter.WriteSectionTitle(_footerText, 0, _report)
 		' Formatting is switched to 0,0 for these cells and back to 1,1 afterwards, so the
 		' following blank line and rulers see the same state as the title.
 		If _mode2 = 1 Then

@@ -37,7 +37,7 @@ Partial Public NotInheritable Class TwoMeansGS
                 Call ReportPrinter.ApplyRulerPreset(0, ulv, imcr)
                 Call ReportPrinter.ApplyTabStops(imcr, _report)
                 Call ReportPrinter.ApplyFormatting(_report, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(1321483) & Ngr.ToString, 0, _report)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(1321483) & Ngr.ToString, 0, _report)
 
                 Call ReportPrinter.ApplyFormatting(_report, 0, 0)
                 CritPData = StringTable.GetString(1321596)

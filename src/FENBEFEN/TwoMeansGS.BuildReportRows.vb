@@ -56,13 +56,13 @@ Partial Public NotInheritable Class TwoMeansGS
                     ' the function names below.
                     Select Case boundaryKind
                         Case 0
-                            ReportPrinter.WriteTitle2(StringTable.GetString(1325370) & vv.ToString, 0, _report)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(1325370) & vv.ToString, 0, _report)
                         Case 1
-                            ReportPrinter.WriteTitle2(StringTable.GetString(1325443) & vv.ToString, 0, _report)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(1325443) & vv.ToString, 0, _report)
                         Case 2
-                            ReportPrinter.WriteTitle2(StringTable.GetString(1325538) & vv.ToString, 0, _report)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(1325538) & vv.ToString, 0, _report)
                         Case 3
-                            ReportPrinter.WriteTitle2(StringTable.GetString(1325633) & vv.ToString, 0, _report)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(1325633) & vv.ToString, 0, _report)
                     End Select
                     ReportPrinter.ApplyFormatting(_report, 0, 0)
                     ReportPrinter.WriteCells(StringTable.GetString(1325756) & ValueFormatter.FormatValue(Boundary, PowerFormat), 0, _report)
@@ -309,7 +309,7 @@ Partial Public NotInheritable Class TwoMeansGS
             ReportPrinter.WriteTitleBlock(_report)
 
             ReportPrinter.ApplyFormatting(_report, 1, 1)
-            ReportPrinter.WriteTitle2(StringTable.GetString(786870), 0, _report)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(786870), 0, _report)
             ReportPrinter.WriteBlankLine(_report)
             ReportPrinter.ApplyFormatting(_report, 0, 0)
             ReportPrinter.WriteCells(StringTable.GetString(1326138), 0, _report)

@@ -45,7 +45,7 @@ Partial Public NotInheritable Class TwoMeansGS
                 ReportPrinter.ApplyRulerPreset(0, Widths, R)
                 ReportPrinter.ApplyTabStops(R, _report)
                 ReportPrinter.ApplyFormatting(_report, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(1324272) & V.ToString(), 0, _report)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(1324272) & V.ToString(), 0, _report)
                 ReportPrinter.ApplyFormatting(_report, 0, 0)
                 ReportPrinter.ApplyFormatting(_report, 1, 1)
                 ReportPrinter.WriteBlankLine(_report)

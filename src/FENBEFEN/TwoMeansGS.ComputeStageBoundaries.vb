@@ -37,7 +37,7 @@ Partial Public NotInheritable Class TwoMeansGS
         ReportPrinter.ApplyRulerPreset(1, cData, TitleRuler)
         ReportPrinter.ApplyTabStops(TitleRuler, _report)
         ReportPrinter.ApplyFormatting(_report, 1, 1)
-        ReportPrinter.WriteTitle2(StringTable.GetString(676010), 0, _report)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(676010), 0, _report)
 
         ' Insert the Header line
         ReportPrinter.ApplyFormatting(_report, 1, 1)

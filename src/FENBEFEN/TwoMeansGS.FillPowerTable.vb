@@ -51,7 +51,7 @@ ShowtheLine:
                 Reporting.ReportPrinter.ApplyRulerPreset(0, XLoc, Ruler)
                 Reporting.ReportPrinter.ApplyTabStops(Ruler, _report)
                 Reporting.ReportPrinter.ApplyFormatting(_report, 1, 1)
-                Reporting.ReportPrinter.WriteTitle2(Reporting.StringTable.GetString(1327357) & _looks(PopCur).InfoTitle, 0, _report)
+                Reporting.ReportPrinter.WriteSectionTitle(Reporting.StringTable.GetString(1327357) & _looks(PopCur).InfoTitle, 0, _report)
                 Reporting.ReportPrinter.ApplyFormatting(_report, 0, 0)
                 Reporting.ReportPrinter.WriteCells(Reporting.StringTable.GetString(1321596) & Reporting.ValueFormatter.FormatValue(_looks(PopCur).InfoMaxVal(PopCur), _valueFormat), 0, _report)
                 Reporting.ReportPrinter.WriteCells(Reporting.StringTable.GetString(1321639) & _looks(0).AltHypoStr, 0, _report)

@@ -65,7 +65,7 @@ Partial Public NotInheritable Class TwoMeansGS
         ' rows must come after the reset.
         Reporting.ReportPrinter.ApplyFormatting(_report, 1, 1)
         _report.FirstSectionTitle = 1
-        Reporting.ReportPrinter.WriteTitle2(Reporting.StringTable.GetString(584940), 0, _report)
+        Reporting.ReportPrinter.WriteSectionTitle(Reporting.StringTable.GetString(584940), 0, _report)
         Reporting.ReportPrinter.WriteBlankLine(_report)
 
         Reporting.ReportPrinter.ApplyTabStops(_rulers(12), _report)

@@ -41,7 +41,7 @@ Partial Public NotInheritable Class TwoMeansGS
                 Reporting.ReportPrinter.ApplyRulerPreset(0, Weights, Ruler0)
                 Reporting.ReportPrinter.ApplyTabStops(Ruler0, _report)
                 Reporting.ReportPrinter.ApplyFormatting(_report, 1, 1)
-                Reporting.ReportPrinter.WriteTitle2(Reporting.StringTable.GetString(201097), 0, _report)
+                Reporting.ReportPrinter.WriteSectionTitle(Reporting.StringTable.GetString(201097), 0, _report)
                 Reporting.ReportPrinter.WriteBlankLine(_report)
                 Reporting.ReportPrinter.WriteRow(Reporting.StringTable.GetString(893770), 0, Reporting.StringTable.GetString(1320503), 0, Reporting.StringTable.GetString(1320510), 0, Reporting.StringTable.GetString(1320519), 0, Reporting.StringTable.GetString(1320510), 0, Reporting.StringTable.GetString(915714), 0, Reporting.StringTable.GetString(1320519), 0, Reporting.StringTable.GetString(1320510), 0, _report)
                 Reporting.ReportPrinter.WriteRow(Reporting.StringTable.GetString(339539), 0, Reporting.StringTable.GetString(1320528), 0, Reporting.StringTable.GetString(1320535), 0, Reporting.StringTable.GetString(204463), 0, Reporting.StringTable.GetString(204463), 0, Reporting.StringTable.GetString(808044), 0, Reporting.StringTable.GetString(670495), 0, Reporting.StringTable.GetString(670495), 0, _report)
@@ -118,7 +118,7 @@ Partial Public NotInheritable Class TwoMeansGS
                 Reporting.ReportPrinter.ApplyRulerPreset(0, Weights, Ruler0)
                 Reporting.ReportPrinter.ApplyTabStops(Ruler0, _report)
                 Reporting.ReportPrinter.ApplyFormatting(_report, 1, 1)
-                Reporting.ReportPrinter.WriteTitle2(Reporting.StringTable.GetString(1320544), 0, _report)
+                Reporting.ReportPrinter.WriteSectionTitle(Reporting.StringTable.GetString(1320544), 0, _report)
                 Reporting.ReportPrinter.ApplyFormatting(_report, 0, 0)
 
                 ' ExtraLabel is appended to this heading line on every page.

@@ -71,7 +71,7 @@ Partial Public NotInheritable Class TwoMeansGS
                 Call ReportPrinter.ApplyRulerPreset(0, Ruler, AS1)
                 Call ReportPrinter.ApplyTabStops(AS1, _report)
                 Call ReportPrinter.ApplyFormatting(_report, 1, 1)
-                Call ReportPrinter.WriteTitle2(StringTable.GetString(1329070) & RepeatLine.ToString() & StringTable.GetString(36888), 0, _report)
+                Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1329070) & RepeatLine.ToString() & StringTable.GetString(36888), 0, _report)
                 Call ReportPrinter.ApplyFormatting(_report, 0, 0)
                 ' Variant 0 prints the full column headings and the results row. Any other variant
                 ' prints two text lines and no results row.

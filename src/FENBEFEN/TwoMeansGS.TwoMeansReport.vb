@@ -59,7 +59,7 @@ Partial Public NotInheritable Class TwoMeansGS
                     Call ReportPrinter.ApplyTabStops(WHRuler, _report)
 
                     Call ReportPrinter.ApplyFormatting(_report, 1, 1)
-                    Call ReportPrinter.WriteTitle2(StringTable.GetString(1320766), 0, _report)
+                    Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1320766), 0, _report)
 
                     Call ReportPrinter.ApplyFormatting(_report, 0, 0)
 

@@ -54,7 +54,7 @@ Partial Public NotInheritable Class TwoMeansGS
                         ' for the column headers, and switched off before the data rows.
                         ReportPrinter.ApplyFormatting(_report, 1, 1)
 
-                        ReportPrinter.WriteTitle2(StringTable.GetString(1328142) &
+                        ReportPrinter.WriteSectionTitle(StringTable.GetString(1328142) &
                             CStr(_looks(stage).Del(j).Delta), 0, _report)
 
                         ReportPrinter.ApplyFormatting(_report, 0, 0)

@@ -37,7 +37,7 @@ Partial Public NotInheritable Class TwoMeansGS
                 ReportPrinter.ApplyFormatting(_report, 1, 1)
                 ' The look number is appended to the title, so each look's table is labelled
                 ' separately.
-                ReportPrinter.WriteTitle2(StringTable.GetString(1323793) & WhichCI.ToString(), 0, _report)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(1323793) & WhichCI.ToString(), 0, _report)
                 ReportPrinter.ApplyFormatting(_report, 0, 0)
                 ' The maximum information is read from the reported look at its own index, not
                 ' from _looks(0).

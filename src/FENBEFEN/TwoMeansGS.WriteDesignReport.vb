@@ -40,7 +40,7 @@ Partial Public NotInheritable Class TwoMeansGS
                 ' Headings are written under formatting (1, 1), and formatting is switched back to
                 ' (0, 0) before the body text.
                 ReportPrinter.ApplyFormatting(_report, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(1322809) & AEntry.ToString(), 0, _report)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(1322809) & AEntry.ToString(), 0, _report)
                 ReportPrinter.ApplyFormatting(_report, 0, 0)
                 ReportPrinter.WriteCells(StringTable.GetString(1321596) & ValueFormatter.FormatValue(_looks(AEntry).InfoMaxVal(AEntry), _valueFormat), 0, _report)
                 ReportPrinter.WriteCells(StringTable.GetString(1321639) & _looks(0).AltHypoStr, 0, _report)

@@ -48,7 +48,7 @@ Partial Public NotInheritable Class TwoMeansGS
 
                 ReportPrinter.ApplyFormatting(_report, 1, 1)
 
-                ReportPrinter.WriteTitle2(StringTable.GetString(1324532) & regp.ToString, 0, _report)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(1324532) & regp.ToString, 0, _report)
                 ReportPrinter.ApplyFormatting(_report, 0, 0)
 
                 ReportPrinter.WriteCells(StringTable.GetString(1321596) & ValueFormatter.FormatValue(_looks(regp).InfoMaxVal(regp), _valueFormat), 0, _report)

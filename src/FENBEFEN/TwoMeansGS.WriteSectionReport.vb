@@ -73,7 +73,7 @@ Partial Public NotInheritable Class TwoMeansGS
                 _report.TitleRuler = _rulers(1)
                 ReportPrinter.WriteTitleBlock(_report)
                 ReportPrinter.ApplyFormatting(_report, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(1322809) & col.ToString(), 0, _report)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(1322809) & col.ToString(), 0, _report)
                 ReportPrinter.ApplyFormatting(_report, 0, 0)
                 ReportPrinter.WriteCells(StringTable.GetString(1321596) & ValueFormatter.FormatValue(_looks(col).InfoMaxVal(col), _valueFormat), 0, _report)
                 ReportPrinter.WriteCells(StringTable.GetString(1321639) & _looks(0).AltHypoStr, 0, _report)

@@ -43,7 +43,7 @@ Partial Public NotInheritable Class TwoMeansGS
                         Reporting.ReportPrinter.ApplyRulerPreset(0, Sr, ptmp)
                         Reporting.ReportPrinter.ApplyTabStops(ptmp, _report)
                         Reporting.ReportPrinter.ApplyFormatting(_report, 1, 1)
-                        Reporting.ReportPrinter.WriteTitle2(Reporting.StringTable.GetString(1327448) & Index.ToString, 0, _report)
+                        Reporting.ReportPrinter.WriteSectionTitle(Reporting.StringTable.GetString(1327448) & Index.ToString, 0, _report)
                         Reporting.ReportPrinter.ApplyFormatting(_report, 0, 0)
                         Reporting.ReportPrinter.WriteCells(Reporting.StringTable.GetString(1321596) & Reporting.ValueFormatter.FormatValue(_looks(Index).InfoMaxVal(Index), _valueFormat), 0, _report)
                         Reporting.ReportPrinter.WriteCells(Reporting.StringTable.GetString(1327547) & Reporting.ValueFormatter.FormatValue(_looks(Index).InfoVal(Index), _valueFormat), 0, _report)

@@ -80,13 +80,13 @@ Partial Public NotInheritable Class TwoMeansGS
                     ' groups, and GSWrite 1 and 3 share the same BE label text.
                     Select Case GSWrite
                         Case 0
-                            ReportPrinter.WriteTitle2(StringTable.GetString(1326475) & GSNum.ToString(), 0, _report)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(1326475) & GSNum.ToString(), 0, _report)
                         Case 1
-                            ReportPrinter.WriteTitle2(StringTable.GetString(1326524) & GSNum.ToString(), 0, _report)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(1326524) & GSNum.ToString(), 0, _report)
                         Case 2
-                            ReportPrinter.WriteTitle2(StringTable.GetString(1326621) & GSNum.ToString(), 0, _report)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(1326621) & GSNum.ToString(), 0, _report)
                         Case 3
-                            ReportPrinter.WriteTitle2(StringTable.GetString(1326718) & GSNum.ToString(), 0, _report)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(1326718) & GSNum.ToString(), 0, _report)
                     End Select
 
                     ReportPrinter.ApplyFormatting(_report, 0, 0)
@@ -368,7 +368,7 @@ Partial Public NotInheritable Class TwoMeansGS
             _report.TitleRuler = _rulers(1)
             ReportPrinter.WriteTitleBlock(_report)
             ReportPrinter.ApplyFormatting(_report, 1, 1)
-            ReportPrinter.WriteTitle2(StringTable.GetString(786841), 0, _report)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(786841), 0, _report)
             ReportPrinter.WriteBlankLine(_report)
             ReportPrinter.ApplyFormatting(_report, 0, 0)
             ReportPrinter.WriteCells(StringTable.GetString(1327145), 0, _report)

@@ -49,7 +49,7 @@ Partial Public NotInheritable Class TwoMeansGS
                 ' Formatting is on for the title and headings and off for the summary lines and
                 ' data rows.
                 ReportPrinter.ApplyFormatting(_report, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(1324532) + _looks(TM).InfoTitle, 0, _report)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(1324532) + _looks(TM).InfoTitle, 0, _report)
                 ReportPrinter.ApplyFormatting(_report, 0, 0)
                 ReportPrinter.WriteCells(StringTable.GetString(1321596) + ValueFormatter.FormatValue(_looks(TM).InfoValMax, _valueFormat), 0, _report)
                 ' The alternative hypothesis always comes from look 0, whatever TM is.

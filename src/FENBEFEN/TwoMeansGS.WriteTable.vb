@@ -37,7 +37,7 @@ Partial Public NotInheritable Class TwoMeansGS
                 'Print heading and definitions
 
                 ReportPrinter.ApplyFormatting(_report, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(1324890) & Iter.ToString, 0, _report)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(1324890) & Iter.ToString, 0, _report)
                 ReportPrinter.ApplyFormatting(_report, 0, 0)
                 ReportPrinter.ApplyFormatting(_report, 1, 1)
 

@@ -52,9 +52,9 @@ Partial Public NotInheritable Class TwoMeansGSa
 		Reporting.ReportPrinter.WriteTitleBlock(_report)
 		Reporting.ReportPrinter.ApplyTabStops(_rulers(1), _report)
 		Reporting.ReportPrinter.ApplyFormatting(_report, 1, 1)
-		' Set before WriteTitle2 so the first title of this section is flagged.
+		' Set before WriteSectionTitle so the first title of this section is flagged.
 		_report.FirstSectionTitle = 1
-		Reporting.ReportPrinter.WriteTitle2(Reporting.StringTable.GetString(584940), 0, _report)
+		Reporting.ReportPrinter.WriteSectionTitle(Reporting.StringTable.GetString(584940), 0, _report)
 		Reporting.ReportPrinter.WriteBlankLine(_report)
 		Reporting.ReportPrinter.ApplyTabStops(_rulers(12), _report)
 		Reporting.ReportPrinter.WriteCells(Reporting.StringTable.GetString(929116), 0, Reporting.StringTable.GetString(929187), 0, Reporting.StringTable.GetString(929212), 0, Reporting.StringTable.GetString(929305), 0, _report)

@@ -40,7 +40,7 @@ Partial Public NotInheritable Class TwoMeansGSa
                 Reporting.ReportPrinter.ApplyRulerPreset(0, Alpha, TT)
                 Reporting.ReportPrinter.ApplyTabStops(TT, _report)
                 Reporting.ReportPrinter.ApplyFormatting(_report, 1, 1)
-                Reporting.ReportPrinter.WriteTitle2((Reporting.StringTable.GetString((1320544))), 0, _report)
+                Reporting.ReportPrinter.WriteSectionTitle((Reporting.StringTable.GetString((1320544))), 0, _report)
                 Reporting.ReportPrinter.ApplyFormatting(_report, 0, 0)
                 Reporting.ReportPrinter.WriteCells((Reporting.StringTable.GetString((1320623)) & _group1Label), 0, _report)
                 Reporting.ReportPrinter.ApplyFormatting(_report, 1, 1)

@@ -23,7 +23,7 @@ Partial Public NotInheritable Class TwoMeansGSa
 				_report.TitleRuler = _rulers(1)
 				ReportPrinter.WriteTitleBlock(_report)
 				ReportPrinter.ApplyFormatting(_report, 1, 1)
-				ReportPrinter.WriteTitle2(StringTable.GetString(1330867) + lookIndex.ToString, 0, _report)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(1330867) + lookIndex.ToString, 0, _report)
 				ReportPrinter.ApplyFormatting(_report, 0, 0)
 				Dim v As String = StringTable.GetString(1321596)
 				Dim s As String = ValueFormatter.FormatValue(_looks(lookIndex).InfoValMax, _valueFormat)

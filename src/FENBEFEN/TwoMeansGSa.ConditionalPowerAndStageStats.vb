@@ -203,7 +203,7 @@ Partial Public NotInheritable Class TwoMeansGSa
                 Call Reporting.ReportPrinter.ApplyRulerPreset(0, ColWidths, TabRuler)
                 Call Reporting.ReportPrinter.ApplyTabStops(TabRuler, _report)
                 Call Reporting.ReportPrinter.ApplyFormatting(_report, 1, 1)
-                Call Reporting.ReportPrinter.WriteTitle2(Reporting.StringTable.GetString(201097), 0, _report)
+                Call Reporting.ReportPrinter.WriteSectionTitle(Reporting.StringTable.GetString(201097), 0, _report)
                 Call Reporting.ReportPrinter.WriteBlankLine(_report)
                 Call Reporting.ReportPrinter.WriteRow(Reporting.StringTable.GetString(893770), 0, Reporting.StringTable.GetString(1320503), 0, Reporting.StringTable.GetString(1320510), 0, Reporting.StringTable.GetString(1320519), 0, Reporting.StringTable.GetString(1320510), 0, Reporting.StringTable.GetString(915714), 0, Reporting.StringTable.GetString(1320519), 0, Reporting.StringTable.GetString(1320510), 0, _report)
                 Call Reporting.ReportPrinter.WriteRow(Reporting.StringTable.GetString(339539), 0, Reporting.StringTable.GetString(1320528), 0, Reporting.StringTable.GetString(1320535), 0, Reporting.StringTable.GetString(204463), 0, Reporting.StringTable.GetString(204463), 0, Reporting.StringTable.GetString(808044), 0, Reporting.StringTable.GetString(670495), 0, Reporting.StringTable.GetString(670495), 0, _report)

@@ -43,7 +43,7 @@ Partial Public NotInheritable Class TwoMeansGSa
                 ReportPrinter.ApplyRulerPreset(0, LOC10, Ruler)
                 ReportPrinter.ApplyTabStops(Ruler, _report)
                 ReportPrinter.ApplyFormatting(_report, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(1332029) + _looks(Indx).InfoTitle, 0, _report)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(1332029) + _looks(Indx).InfoTitle, 0, _report)
                 ReportPrinter.ApplyFormatting(_report, 0, 0)
                 ReportPrinter.WriteCells(StringTable.GetString(1321596) + ValueFormatter.FormatValue(_looks(Indx).InfoValMax, _valueFormat), 0, _report)
                 ReportPrinter.WriteCells(StringTable.GetString(1327547) + ValueFormatter.FormatValue(_looks(Indx).InfoVal(Indx), _valueFormat), 0, _report)

@@ -49,13 +49,13 @@ Partial Public NotInheritable Class TwoMeansGSa
                 ' the rest of the header block still prints.
                 Select Case OneOrTwo
                     Case Is = 0
-                        Reporting.ReportPrinter.WriteTitle2(Reporting.StringTable.GetString(1331651), 0, _report)
+                        Reporting.ReportPrinter.WriteSectionTitle(Reporting.StringTable.GetString(1331651), 0, _report)
                     Case Is = 1
-                        Reporting.ReportPrinter.WriteTitle2(Reporting.StringTable.GetString(1331682), 0, _report)
+                        Reporting.ReportPrinter.WriteSectionTitle(Reporting.StringTable.GetString(1331682), 0, _report)
                     Case Is = 2
-                        Reporting.ReportPrinter.WriteTitle2(Reporting.StringTable.GetString(1331755), 0, _report)
+                        Reporting.ReportPrinter.WriteSectionTitle(Reporting.StringTable.GetString(1331755), 0, _report)
                     Case Is = 3
-                        Reporting.ReportPrinter.WriteTitle2(Reporting.StringTable.GetString(1331820), 0, _report)
+                        Reporting.ReportPrinter.WriteSectionTitle(Reporting.StringTable.GetString(1331820), 0, _report)
                 End Select
                 Reporting.ReportPrinter.ApplyFormatting(_report, 0, 0)
                 ' The overall alpha level uses the same _spentFormat as the spent columns, so the

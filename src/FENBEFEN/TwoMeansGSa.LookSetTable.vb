@@ -43,7 +43,7 @@ Partial Public NotInheritable Class TwoMeansGSa
                 ReportPrinter.ApplyTabStops(RT, _report)
                 ReportPrinter.ApplyFormatting(_report, 1, 1)
 
-                ReportPrinter.WriteTitle2(StringTable.GetString(1327357) & _looks(i).InfoTitle, 0, _report)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(1327357) & _looks(i).InfoTitle, 0, _report)
                 ReportPrinter.ApplyFormatting(_report, 0, 0)
                 ReportPrinter.WriteCells(StringTable.GetString(1321596) & _
                 ValueFormatter.FormatValue(_looks(i).InfoValMax, _valueFormat), 0, _report)

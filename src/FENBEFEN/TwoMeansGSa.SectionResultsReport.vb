@@ -52,7 +52,7 @@ Partial Public NotInheritable Class TwoMeansGSa
 				
 				
 				ReportPrinter.ApplyFormatting(_report, 1, 1)
-				ReportPrinter.WriteTitle2(StringTable.GetString(1324532) & _looks(lookIndex).InfoTitle, 0, _report)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(1324532) & _looks(lookIndex).InfoTitle, 0, _report)
 				
 				ReportPrinter.ApplyFormatting(_report, 0, 0)
 				ReportPrinter.WriteCells(StringTable.GetString(1321596) & ValueFormatter.FormatValue(_looks(lookIndex).InfoValMax, _valueFormat), 0, _report)

@@ -38,7 +38,7 @@ Partial Public NotInheritable Class TwoMeansGSa
                 ReportPrinter.ApplyRulerPreset(0, cRuler, [cType])
                 ReportPrinter.ApplyTabStops([cType], _report)
                 ReportPrinter.ApplyFormatting(_report, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(1332098), 0, _report)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(1332098), 0, _report)
                 ReportPrinter.ApplyFormatting(_report, 0, 0)
                 Select Case _looks(StageNumber).Action
                     Case Enums._GSAction.AcceptLastStage

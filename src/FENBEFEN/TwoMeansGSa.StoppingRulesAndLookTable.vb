@@ -170,7 +170,7 @@ Namespace FENBEFEN
 					ReportPrinter.ApplyRulerPreset(0, dynWa32, liwR4)
 					ReportPrinter.ApplyTabStops(liwR4, _report)
 					ReportPrinter.ApplyFormatting(_report, 1, 1)
-					ReportPrinter.WriteTitle2(StringTable.GetString(1330427) & _
+					ReportPrinter.WriteSectionTitle(StringTable.GetString(1330427) & _
 					 (n0).ToString, 0, _report)
 					ReportPrinter.ApplyFormatting(
 					 _report, 0, 0)

@@ -105,7 +105,7 @@ Partial Public NotInheritable Class TwoMeansGSa
                 '*** Make 2 - line header
                 ReportPrinter.ApplyFormatting(_report, 1, 1)
                 ' The title ends with the number of looks, so LookType 4 appends "4".
-                Call ReportPrinter.WriteTitle2(StringTable.GetString(1330962) & LookType.ToString, 0, _report)
+                Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1330962) & LookType.ToString, 0, _report)
                 ReportPrinter.ApplyFormatting(_report, 0, 0)
                 ReportPrinter.ApplyFormatting(_report, 1, 1)
                 Labels = New String() {StringTable.GetString(191256), StringTable.GetString(1236333), StringTable.GetString(1236338), StringTable.GetString(1331029), StringTable.GetString(1331040), StringTable.GetString(804633), StringTable.GetString(1324505), StringTable.GetString(1324510), StringTable.GetString(1324515), "", StringTable.GetString(50054), StringTable.GetString(50054), StringTable.GetString(50054)}

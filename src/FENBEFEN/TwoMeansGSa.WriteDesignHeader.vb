@@ -29,7 +29,7 @@ Partial Public NotInheritable Class TwoMeansGSa
         ReportPrinter.ApplyRulerPreset(1, Y, LR1)
         ReportPrinter.ApplyTabStops(LR1, _report)
         ReportPrinter.ApplyFormatting(_report, 1, 1)
-        ReportPrinter.WriteTitle2(StringTable.GetString(676010), 0, _report)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(676010), 0, _report)
         ReportPrinter.ApplyFormatting(_report, 1, 1)
         Headings = New String() {StringTable.GetString(485590), StringTable.GetString(340963)}
         ReportPrinter.WriteBlankLine(_report)

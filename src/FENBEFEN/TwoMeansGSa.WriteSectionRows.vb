@@ -65,13 +65,13 @@ Partial Public NotInheritable Class TwoMeansGSa
                 '----------------------------------
                 Select Case TestPart
                     Case 0
-                        ReportPrinter.WriteTitle2(StringTable.GetString(1331074), 0, _report)
+                        ReportPrinter.WriteSectionTitle(StringTable.GetString(1331074), 0, _report)
                     Case 1
-                        ReportPrinter.WriteTitle2(StringTable.GetString(1331127), 0, _report)
+                        ReportPrinter.WriteSectionTitle(StringTable.GetString(1331127), 0, _report)
                     Case 2
-                        ReportPrinter.WriteTitle2(StringTable.GetString(1331220), 0, _report)
+                        ReportPrinter.WriteSectionTitle(StringTable.GetString(1331220), 0, _report)
                     Case 3
-                        ReportPrinter.WriteTitle2(StringTable.GetString(1331305), 0, _report)
+                        ReportPrinter.WriteSectionTitle(StringTable.GetString(1331305), 0, _report)
                 End Select
 
                 ui = 0 : coli = 0

@@ -35,7 +35,7 @@ Partial Public NotInheritable Class ZIPcode
                 ProgressReporter.DoEvents()
                 ReportPrinter.ApplyTabStops(_rulers(1), _heading)
                 ReportPrinter.ApplyFormatting(_heading, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(1072424), 0, _heading)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(1072424), 0, _heading)
                 ReportPrinter.WriteBlankLine(_heading)
 
                 ' These are the nine column spacing inputs, indexed 0 to 8, for the coefficient
@@ -156,7 +156,7 @@ Partial Public NotInheritable Class ZIPcode
                 ProgressReporter.DoEvents()
                 ReportPrinter.ApplyTabStops(_rulers(1), _heading)
                 ReportPrinter.ApplyFormatting(_heading, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(867185), 0, _heading)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(867185), 0, _heading)
                 ReportPrinter.WriteBlankLine(_heading)
                 ReportPrinter.ApplyTabStops(_rulers(10), _heading)
                 ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(808561), 0, StringTable.GetString(808561), 0, StringTable.GetString(843027), 0, StringTable.GetString(1073079), 0, StringTable.GetString(799489), 0, StringTable.GetString(799489), 0, _heading)

@@ -54,7 +54,7 @@ Partial Public NotInheritable Class ZIPcode
 
                 YName = RegSumInstance.Mdl(0).YName
 
-                Call ReportPrinter.WriteTitle2(StringTable.GetString(1341700), 0, _heading)
+                Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1341700), 0, _heading)
 
                 Call ReportPrinter.WriteRow(StringTable.GetString(198178), 0,
                                             StringTable.GetString(198178), 0,
@@ -233,7 +233,7 @@ Partial Public NotInheritable Class ZIPcode
 
                 Call ReportPrinter.ApplyFormatting(_heading, 1, 1)
 
-                Call ReportPrinter.WriteTitle2(StringTable.GetString(1072047) & ValueFormatter.FormatValue(RegSumInstance.Exposure, _formatStrings(7)), 0, _heading)
+                Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1072047) & ValueFormatter.FormatValue(RegSumInstance.Exposure, _formatStrings(7)), 0, _heading)
 
                 Call ReportPrinter.WriteBlankLine(_heading)
 

@@ -30,7 +30,7 @@ Partial Public NotInheritable Class ZIPcode
                 Call ProgressReporter.DoEvents()
                 Call ReportPrinter.ApplyTabStops(_rulers(1), _heading)
                 Call ReportPrinter.ApplyFormatting(_heading, 1, 1)
-                Call ReportPrinter.WriteTitle2(StringTable.GetString(1342946), 0, _heading)
+                Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1342946), 0, _heading)
                 Call ReportPrinter.WriteBlankLine(_heading)
                 ReDim XStatus(8)
                 XStatus(0) = 0

@@ -21,7 +21,7 @@ Partial NotInheritable Class ZIPcode
       ReportPrinter.ApplyFormatting(_heading, 1, 1)
       _heading.FirstSectionTitle = 1
 
-      ReportPrinter.WriteTitle2(StringTable.GetString(576077), 0, _heading)
+      ReportPrinter.WriteSectionTitle(StringTable.GetString(576077), 0, _heading)
       ReportPrinter.WriteBlankLine(_heading)
 
       ReportPrinter.AddSectionEntry(11, 11, _sectionTotal, _sectionLists)

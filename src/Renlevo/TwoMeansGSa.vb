@@ -58,7 +58,7 @@ Partial Public NotInheritable Class TwoMeansGSa
                 Call ReportPrinter.ApplyRulerPreset(0, Cols, Ruler)
                 Call ReportPrinter.ApplyTabStops(Ruler, _report)
                 Call ReportPrinter.ApplyFormatting(_report, 1, 1)
-                Call ReportPrinter.WriteTitle2(StringTable.GetString(1320766), 0, _report)
+                Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1320766), 0, _report)
                 Call ReportPrinter.ApplyFormatting(_report, 0, 0)
                 Call ReportPrinter.WriteCells(StringTable.GetString(1320825) & ValueFormatter.FormatValue(_betaLevel, _labelFormat), 0, _report)
                 Call ReportPrinter.ApplyFormatting(_report, 1, 1)

@@ -89,7 +89,7 @@ Partial Friend NotInheritable Class AnalysisReport
         ReportPrinter.WriteTitleBlock(HeTestKind)
         ReportPrinter.ApplyTabStops(_rulers(17), HeTestKind)
         ReportPrinter.ApplyFormatting(HeTestKind, 1, 1)
-        ReportPrinter.WriteTitle2(StringTable.GetString(867673), 0, HeTestKind)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(867673), 0, HeTestKind)
         ReportPrinter.WriteBlankLine(HeTestKind)
         ReportPrinter.ApplyFormatting(HeTestKind, 1, 1)
         ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(1113277), 0, StringTable.GetString(959441), 0, StringTable.GetString(959441), 0, HeTestKind)

@@ -13,7 +13,7 @@ Namespace Reporting
             ReportPrinter.ApplyTabStops(_rulers(1), HeTestKind)
             ReportPrinter.ApplyFormatting(HeTestKind, 1, 1)
             HeTestKind.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(772445), 0, HeTestKind)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(772445), 0, HeTestKind)
             ReportPrinter.WriteBlankLine(HeTestKind)
             ReportPrinter.AddSectionEntry(6, 6, Segment, Sections)
 
@@ -83,7 +83,7 @@ Namespace Reporting
             ReportPrinter.WriteTitleBlock(HeTestKind)
             ReportPrinter.ApplyTabStops(_rulers(1), HeTestKind)
             ReportPrinter.ApplyFormatting(HeTestKind, 1, 1)
-            ReportPrinter.WriteTitle2(StringTable.GetString(858426), 0, HeTestKind)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(858426), 0, HeTestKind)
             ReportPrinter.AddSectionEntry(41, 41, Segment, Sections)
             ReportPrinter.ApplyTabStops(_rulers(11), HeTestKind)
             ReportPrinter.WriteCells(StringTable.GetString(895647), 0, StringTable.GetString(519933), 0, StringTable.GetString(329283), 0, HeTestKind)

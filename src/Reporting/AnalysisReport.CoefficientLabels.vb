@@ -23,7 +23,7 @@ Namespace Reporting
             ReportPrinter.ApplyTabStops(_rulers(1), HeTestKind)
             ReportPrinter.ApplyFormatting(HeTestKind, 1, 1)
             HeTestKind.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(1110131), 0, HeTestKind)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(1110131), 0, HeTestKind)
 
             ReportPrinter.AddSectionEntry(43, 43, Segment, Sections)
             ReportPrinter.WriteBlankLine(HeTestKind)
@@ -65,7 +65,7 @@ Namespace Reporting
             ReportPrinter.ApplyTabStops(_rulers(1), HeTestKind)
             ReportPrinter.ApplyFormatting(HeTestKind, 1, 1)
             HeTestKind.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(1110298), 0, HeTestKind)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(1110298), 0, HeTestKind)
 
             ReportPrinter.AddSectionEntry(43, 43, Segment, Sections)
             ReportPrinter.WriteBlankLine(HeTestKind)

@@ -108,7 +108,7 @@ Partial Friend NotInheritable Class AnalysisReport
             Case 3
                 Hint = StringTable.GetString(663186)
         End Select
-        Call ReportPrinter.WriteTitle2(Hint, 0, HeTestKind)
+        Call ReportPrinter.WriteSectionTitle(Hint, 0, HeTestKind)
         Call ReportPrinter.WriteBlankLine(HeTestKind)
         Call ReportPrinter.ApplyTabStops(_rulers(3), HeTestKind)
         Call ReportPrinter.ApplyFormatting(HeTestKind, 1, 1)

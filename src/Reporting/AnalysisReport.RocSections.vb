@@ -53,7 +53,7 @@ Partial Friend NotInheritable Class AnalysisReport
         ReportPrinter.ApplyTabStops(_rulers(1), HeTestKind)
         ReportPrinter.ApplyFormatting(HeTestKind, 1, 1)
         ReportPrinter.ApplyTabStops(_rulers(16), HeTestKind)
-        ReportPrinter.WriteTitle2(StringTable.GetString(1109546) + _rowLabels(ColumnWidth), 0, HeTestKind)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(1109546) + _rowLabels(ColumnWidth), 0, HeTestKind)
         ReportPrinter.WriteBlankLine(HeTestKind)
         ReportPrinter.WriteRow(StringTable.GetString(799954), 0, StringTable.GetString(1109589), 0, StringTable.GetString(1109602), 0, StringTable.GetString(1109615), 0, StringTable.GetString(1109628), 0, StringTable.GetString(1109641), 0, StringTable.GetString(1109664), 0, StringTable.GetString(1109641), 0, StringTable.GetString(220365), 0, (""), 0, HeTestKind)
         ReportPrinter.WriteRow(StringTable.GetString(1109687), 0, StringTable.GetString(2626), 0, StringTable.GetString(2606), 0, StringTable.GetString(2586), 0, StringTable.GetString(2549), 0, StringTable.GetString(1109700), 0, StringTable.GetString(1109715), 0, StringTable.GetString(1109730), 0, StringTable.GetString(836910), 0, (""), 0, HeTestKind)

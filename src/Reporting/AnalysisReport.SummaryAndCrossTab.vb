@@ -12,7 +12,7 @@ Partial Friend NotInheritable Class AnalysisReport
             ReportPrinter.ApplyFormatting(HeTestKind, 1, 1)
         End With
         HeTestKind.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(StringTable.GetString(634084), 0, HeTestKind)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(634084), 0, HeTestKind)
         ReportPrinter.WriteBlankLine(HeTestKind)
         ReportPrinter.AddSectionEntry(5, 5, Segment, Sections)
         ' The body switches to the four-cell ruler that the title block also uses.

@@ -51,7 +51,7 @@ Partial Friend NotInheritable Class AnalysisState
 
                     ' Titles
                     ReportPrinter.ApplyFormatting(Heterogeneity, 1, 1)
-                    ReportPrinter.WriteTitle2(StringTable.GetString(951280), 0, Heterogeneity)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(951280), 0, Heterogeneity)
                     ReportPrinter.ApplyFormatting(Heterogeneity, 0, 0)
                     ReportPrinter.WriteCells(StringTable.GetString(950747) & _model.SourceName, 0, Heterogeneity)
                     ReportPrinter.WriteCells(StringTable.GetString(950780) & _suffix, 0, Heterogeneity)

@@ -184,7 +184,7 @@ Partial Friend NotInheritable Class AnalysisState
         ReportPrinter.ApplyTabStops(_rulers(1), Heterogeneity)
         ReportPrinter.ApplyFormatting(Heterogeneity, 1, 1)
         Heterogeneity.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(StringTable.GetString(634084), 0, Heterogeneity)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(634084), 0, Heterogeneity)
         ReportPrinter.AddSectionEntry(16, 16, Rotation, _sectionLists)
         ReportPrinter.WriteBlankLine(Heterogeneity)
         ReportPrinter.ApplyTabStops(_rulers(11), Heterogeneity)

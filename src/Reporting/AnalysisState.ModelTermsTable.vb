@@ -26,7 +26,7 @@ Namespace Reporting
                         ReportPrinter.WriteTitleBlock(Heterogeneity)
                         ReportPrinter.ApplyTabStops(_rulers(13), Heterogeneity)
                         ReportPrinter.ApplyFormatting(Heterogeneity, 1, 1)
-                        ReportPrinter.WriteTitle2(StringTable.GetString(950688), 0, Heterogeneity)
+                        ReportPrinter.WriteSectionTitle(StringTable.GetString(950688), 0, Heterogeneity)
                         ReportPrinter.ApplyFormatting(Heterogeneity, 0, 0)
                         ReportPrinter.WriteCells(StringTable.GetString(950747) & _model.VariableName, 0, Heterogeneity)
                         ReportPrinter.WriteCells(StringTable.GetString(950780) & _suffix, 0, Heterogeneity)

@@ -35,7 +35,7 @@ Partial Friend NotInheritable Class AnalysisState
         ReportPrinter.WriteTitleBlock(Heterogeneity)
         ReportPrinter.ApplyTabStops(_rulers(1), Heterogeneity)
         ReportPrinter.ApplyFormatting(Heterogeneity, 1, 1)
-        ReportPrinter.WriteTitle2(StringTable.GetString(13254), 0, Heterogeneity)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(13254), 0, Heterogeneity)
         ReportPrinter.WriteBlankLine(Heterogeneity)
         ReportPrinter.ApplyTabStops(_rulers(5), Heterogeneity)
         ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, StringTable.GetString(824648), 0, StringTable.GetString(912713), 0, StringTable.GetString(912713), 0, Heterogeneity)

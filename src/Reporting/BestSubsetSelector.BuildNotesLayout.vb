@@ -29,45 +29,45 @@ Partial Class BestSubsetSelector
         ' the Rulers(1) tab stops stay in effect.
         Select Case Data.ModelType
             Case 1
-                ReportPrinter.WriteTitle2(ResourceStrings.GetText(876999), 0, Report)
+                ReportPrinter.WriteSectionTitle(ResourceStrings.GetText(876999), 0, Report)
 
             Case 2
-                ReportPrinter.WriteTitle2(ResourceStrings.GetText(831105), 0, Report)
+                ReportPrinter.WriteSectionTitle(ResourceStrings.GetText(831105), 0, Report)
 
             Case 3
-                ReportPrinter.WriteTitle2(ResourceStrings.GetText(877052), 0, Report)
+                ReportPrinter.WriteSectionTitle(ResourceStrings.GetText(877052), 0, Report)
 
             Case 4
-                ReportPrinter.WriteTitle2(ResourceStrings.GetText(866753), 0, Report)
+                ReportPrinter.WriteSectionTitle(ResourceStrings.GetText(866753), 0, Report)
 
             Case 5
-                ReportPrinter.WriteTitle2(ResourceStrings.GetText(866818), 0, Report)
+                ReportPrinter.WriteSectionTitle(ResourceStrings.GetText(866818), 0, Report)
 
             Case 6
-                ReportPrinter.WriteTitle2(ResourceStrings.GetText(877163), 0, Report)
+                ReportPrinter.WriteSectionTitle(ResourceStrings.GetText(877163), 0, Report)
 
             Case 7
-                ReportPrinter.WriteTitle2(ResourceStrings.GetText(1109014), 0, Report)
+                ReportPrinter.WriteSectionTitle(ResourceStrings.GetText(1109014), 0, Report)
 
             ' Cases 8 to 10 add the C2 variable label and the category at rowIndex to the title,
             ' so rowIndex must be a valid index into Categories(0).C.
             Case 8
-                ReportPrinter.WriteTitle2(ResourceStrings.GetText(1109047) & Data.ReportData.VLab(Data.NAllVD1) & ResourceStrings.GetText(567839) & Data.ReportData.Cat(0).C(rowIndex), 0, Report)
+                ReportPrinter.WriteSectionTitle(ResourceStrings.GetText(1109047) & Data.ReportData.VLab(Data.NAllVD1) & ResourceStrings.GetText(567839) & Data.ReportData.Cat(0).C(rowIndex), 0, Report)
 
             Case 9
-                ReportPrinter.WriteTitle2(ResourceStrings.GetText(1109086) & Data.ReportData.VLab(Data.NAllVD1) & ResourceStrings.GetText(567839) & Data.ReportData.Cat(0).C(rowIndex), 0, Report)
+                ReportPrinter.WriteSectionTitle(ResourceStrings.GetText(1109086) & Data.ReportData.VLab(Data.NAllVD1) & ResourceStrings.GetText(567839) & Data.ReportData.Cat(0).C(rowIndex), 0, Report)
 
             Case 10
-                ReportPrinter.WriteTitle2(ResourceStrings.GetText(1109153) & Data.ReportData.VLab(Data.NAllVD1) & ResourceStrings.GetText(567839) & Data.ReportData.Cat(0).C(rowIndex), 0, Report)
+                ReportPrinter.WriteSectionTitle(ResourceStrings.GetText(1109153) & Data.ReportData.VLab(Data.NAllVD1) & ResourceStrings.GetText(567839) & Data.ReportData.Cat(0).C(rowIndex), 0, Report)
 
             Case 14
-                ReportPrinter.WriteTitle2(ResourceStrings.GetText(1109218), 0, Report)
+                ReportPrinter.WriteSectionTitle(ResourceStrings.GetText(1109218), 0, Report)
 
             Case 15
-                ReportPrinter.WriteTitle2(ResourceStrings.GetText(1109263), 0, Report)
+                ReportPrinter.WriteSectionTitle(ResourceStrings.GetText(1109263), 0, Report)
 
             Case 16
-                ReportPrinter.WriteTitle2(ResourceStrings.GetText(1150021), 0, Report)
+                ReportPrinter.WriteSectionTitle(ResourceStrings.GetText(1150021), 0, Report)
 
         End Select
 

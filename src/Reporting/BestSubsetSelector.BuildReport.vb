@@ -27,7 +27,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
         ' The title joins the model-type name with the response variable's label and its Ref.
         CategoryLabel = CategoryLabel & StringTable.GetString(1150833) & Data.ReportData.VLab(Data.ResponseIndex) & StringTable.GetString(567839) & Data.ReportData.Vars(Data.ResponseIndex).Ref & StringTable.GetString(36888)
 
-        ReportPrinter.WriteTitle2(CategoryLabel, 0, Report)
+        ReportPrinter.WriteSectionTitle(CategoryLabel, 0, Report)
         ReportPrinter.ApplyTabStops(Rulers(3), Report)
         ReportPrinter.ApplyFormatting(Report, 1, 0)
         ' Types 2 and 3 put the confidence level into two headings. Type 3 writes five columns,

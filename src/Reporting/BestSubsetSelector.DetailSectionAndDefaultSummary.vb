@@ -26,7 +26,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
                 ReportPrinter.ApplyTabStops(Rulers(1), Report)
 
                 ReportPrinter.ApplyFormatting(Report, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(865157), 0, Report)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(865157), 0, Report)
                 ReportPrinter.ApplyTabStops(Rulers(13), Report)
                 ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(808561), 0, StringTable.GetString(808561), 0, StringTable.GetString(843027), 0, StringTable.GetString(799489), 0, StringTable.GetString(799489), 0, Report)
                 ReportPrinter.WriteRow(StringTable.GetString(803426), 0, StringTable.GetString(830424), 0, StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, StringTable.GetString(843034), 0, StringTable.GetString(830499), 0, StringTable.GetString(830514), 0, Report)
@@ -77,7 +77,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
         ReportPrinter.ApplyTabStops(Rulers(7), Report)
 
         ReportPrinter.ApplyFormatting(Report, 1, 1)
-        ReportPrinter.WriteTitle2(StringTable.GetString(866320), 0, Report)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(866320), 0, Report)
         ReportPrinter.ApplyFormatting(Report, 1, 1)
         ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(959378), 0, "", 0, "", 0, Report)
         ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(959395), 0, "", 0, "", 0, Report)

@@ -11,7 +11,7 @@ Namespace Reporting
             ReportPrinter.WriteTitleBlock(Report)
             ReportPrinter.ApplyTabStops(Rulers(17), Report)
             ReportPrinter.ApplyFormatting(Report, 1, 1)
-            ReportPrinter.WriteTitle2(StringTable.GetString(866377), 0, Report)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(866377), 0, Report)
             ReportPrinter.ApplyFormatting(Report, 1, 1)
             ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(647241), 0, StringTable.GetString(959441), 0, StringTable.GetString(959441), 0, Report)
             ReportPrinter.Invoke(StringTable.GetString(950907), 0, "", 0, StringTable.GetString(843027), 0, StringTable.GetString(959460), 0, StringTable.GetString(959395), 0, StringTable.GetString(1150656), 0, Report)

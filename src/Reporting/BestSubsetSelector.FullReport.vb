@@ -11,7 +11,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
 	        Call ReportPrinter.ApplyTabStops(Rulers(1), Report)
 	        Call ReportPrinter.ApplyFormatting(Report, 1, 1)
 	        Report.FirstSectionTitle = 1
-	        Call ReportPrinter.WriteTitle2(StringTable.GetString(1114051), 0, Report)
+	        Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1114051), 0, Report)
 	        Call ReportPrinter.AddSectionEntry(43, 43, SectionCount2, Sections)
 	        Call ReportPrinter.ApplyTabStops(Rulers(4), Report)
 	        ' Category codes run from 1 to GroupCount. The reference category gets no line because
@@ -47,7 +47,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
             Call ReportPrinter.ApplyTabStops(Rulers(1), Report)
             Call ReportPrinter.ApplyFormatting(Report, 1, 1)
             Report.FirstSectionTitle = 1
-            Call ReportPrinter.WriteTitle2(StringTable.GetString(857271), 0, Report)
+            Call ReportPrinter.WriteSectionTitle(StringTable.GetString(857271), 0, Report)
             Call ReportPrinter.AddSectionEntry(5, 5, SectionCount2, Sections)
             Call ReportPrinter.ApplyTabStops(Rulers(4), Report)
             ' The header repeats one label pair twice because each following row carries two

@@ -139,7 +139,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
                 ProgressReporter.DoEvents()
                 ReportPrinter.ApplyTabStops(Rulers(1), Report)
                 ReportPrinter.ApplyFormatting(Report, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(865220), 0, Report)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(865220), 0, Report)
                 ReportPrinter.ApplyTabStops(Rulers(12), Report)
                 ReportPrinter.Invoke(StringTable.GetString(808514), 0, StringTable.GetString(808514), 0, StringTable.GetString(843027), 0, StringTable.GetString(647241), 0, StringTable.GetString(647241), 0, Report)
                 ReportPrinter.Invoke(StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, StringTable.GetString(843034), 0, StringTable.GetString(340963), 0, StringTable.GetString(247822), 0, Report)

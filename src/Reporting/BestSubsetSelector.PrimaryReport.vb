@@ -55,7 +55,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
 		ReportPrinter.ApplyTabStops(Rulers(1), Report)
 		ReportPrinter.ApplyFormatting(Report, 1, 1)
 		ReportPrinter.ApplyTabStops(Rulers(16), Report)
-		ReportPrinter.WriteTitle2(StringTable.GetString(1150136) & Data.ReportData.Cat(0).C(CategoryIndex), 0, Report)
+		ReportPrinter.WriteSectionTitle(StringTable.GetString(1150136) & Data.ReportData.Cat(0).C(CategoryIndex), 0, Report)
 		ReportPrinter.WriteRow(StringTable.GetString(799954), 0, StringTable.GetString(1109589), 0, StringTable.GetString(1109602), 0, StringTable.GetString(1109615), 0, StringTable.GetString(1109628), 0, StringTable.GetString(1109641), 0, StringTable.GetString(1109664), 0, StringTable.GetString(1109641), 0, StringTable.GetString(220365), 0, "", 0, Report)
 		ReportPrinter.WriteRow(StringTable.GetString(1109687), 0, StringTable.GetString(2626), 0, StringTable.GetString(2606), 0, StringTable.GetString(2586), 0, StringTable.GetString(2549), 0, StringTable.GetString(1109700), 0, StringTable.GetString(1109715), 0, StringTable.GetString(1109730), 0, StringTable.GetString(836910), 0, "", 0, Report)
 		ReportPrinter.ApplyFormatting(Report, 0, 0)

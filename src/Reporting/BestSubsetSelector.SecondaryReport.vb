@@ -12,7 +12,7 @@ Friend NotInheritable Partial Class BestSubsetSelector
         ReportPrinter.ApplyTabStops(Rulers(1), Report)
         ReportPrinter.ApplyFormatting(Report, 1, 1)
         Report.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(StringTable.GetString(876948), 0, Report)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(876948), 0, Report)
         ReportPrinter.AddSectionEntry(6, 6, SectionCount2, Sections)
 
         ReportPrinter.ApplyTabStops(Rulers(14), Report)
@@ -62,7 +62,7 @@ Friend NotInheritable Partial Class BestSubsetSelector
         ReportPrinter.WriteTitleBlock(Report)
         ReportPrinter.ApplyTabStops(Rulers(1), Report)
         ReportPrinter.ApplyFormatting(Report, 1, 1)
-        ReportPrinter.WriteTitle2(StringTable.GetString(858426), 0, Report)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(858426), 0, Report)
         ReportPrinter.AddSectionEntry(41, 41, SectionCount2, Sections)
 
         ReportPrinter.ApplyTabStops(Rulers(11), Report)

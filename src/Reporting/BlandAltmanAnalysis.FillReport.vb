@@ -31,9 +31,9 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
 
             'Show the options prior to the output
             Call ReportPrinter.ApplyFormatting(_heMode, 1, 1)
-            ' FirstSectionTitle is set to 1 before every WriteTitle2 call in this method.
+            ' FirstSectionTitle is set to 1 before every WriteSectionTitle call in this method.
             _heMode.FirstSectionTitle = 1
-            Call ReportPrinter.WriteTitle2(StringTable.GetString(914059), 0, _heMode)
+            Call ReportPrinter.WriteSectionTitle(StringTable.GetString(914059), 0, _heMode)
             Call ReportPrinter.SetRulerSevenTabStops(_ruler, 8, 0.5, 1.2, 3.3, 4.3, 5.6, 6.8, 7.2, 7.6, 0, 0, 1, 1, 1, 1, 1, 1)
             Call ReportPrinter.ApplyTabStops(_ruler, _heMode)
             Call ReportPrinter.WriteBlankLine(_heMode)
@@ -56,7 +56,7 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
             'Show the options prior to the output
             Call ReportPrinter.ApplyFormatting(_heMode, 1, 1)
             _heMode.FirstSectionTitle = 1
-            Call ReportPrinter.WriteTitle2(StringTable.GetString(201097), 0, _heMode)
+            Call ReportPrinter.WriteSectionTitle(StringTable.GetString(201097), 0, _heMode)
             ' The section entry is added right after the title and before any table rows. The bias
             ' and LoA sections use 78 with _pageIndex instead.
             Call ReportPrinter.AddSectionEntry(71, 65, _rulerCount, _sections)
@@ -121,7 +121,7 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
                 Call ReportPrinter.ApplyFormatting(_heMode, 1, 1)
                 _heMode.FirstSectionTitle = 1
                 Dim sectionTitle As String = StringTable.GetString(914533)
-                Call ReportPrinter.WriteTitle2(sectionTitle, 0, _heMode)
+                Call ReportPrinter.WriteSectionTitle(sectionTitle, 0, _heMode)
                 Call ReportPrinter.ApplyFormatting(_heMode, 0, 0)
             With _analysis
                 .AlphaStr = StringTable.GetString(913744) & ValueFormatter.FormatValue(_analysis.Alpha, StringTable.GetString(339757))
@@ -170,7 +170,7 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
                 Call ReportPrinter.ApplyFormatting(_heMode, 1, 1)
                 _heMode.FirstSectionTitle = 1
                 Dim myTitle As String = StringTable.GetString(914667)
-                Call ReportPrinter.WriteTitle2(myTitle, 0, _heMode)
+                Call ReportPrinter.WriteSectionTitle(myTitle, 0, _heMode)
                 Call ReportPrinter.ApplyFormatting(_heMode, 0, 0)
             With _analysis
                     .AlphaStr = StringTable.GetString(913744) & ValueFormatter.FormatValue(_analysis.Alpha, StringTable.GetString(339757))
@@ -220,7 +220,7 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
                 Call ReportPrinter.ApplyFormatting(_heMode, 1, 1)
                 _heMode.FirstSectionTitle = 1
                 Dim myTitle As String = StringTable.GetString(914820)
-                Call ReportPrinter.WriteTitle2(myTitle, 0, _heMode)
+                Call ReportPrinter.WriteSectionTitle(myTitle, 0, _heMode)
                 Call ReportPrinter.ApplyFormatting(_heMode, 0, 0)
             With _analysis
                     .AlphaStr = StringTable.GetString(913744) & ValueFormatter.FormatValue(_analysis.Alpha, StringTable.GetString(339757))

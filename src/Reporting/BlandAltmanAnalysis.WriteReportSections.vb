@@ -35,7 +35,7 @@ Namespace Reporting
 
                 ReportPrinter.ApplyFormatting(_heMode, 1, 1)
                 _heMode.FirstSectionTitle = 1
-                ReportPrinter.WriteTitle2(StringTable.GetString(201097), 0, _heMode)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(201097), 0, _heMode)
 
                 ReportPrinter.AddSectionEntry(71, 65, _rulerCount, _sections)
 
@@ -125,7 +125,7 @@ Namespace Reporting
                 _heMode.FirstSectionTitle = 1
 
                 Dim s As String = StringTable.GetString(914533)
-                ReportPrinter.WriteTitle2(s, 0, _heMode)
+                ReportPrinter.WriteSectionTitle(s, 0, _heMode)
 
                 ReportPrinter.ApplyFormatting(_heMode, 0, 0)
                 ' LmtMultiplier is printed with ToString, so it follows the current culture and
@@ -204,7 +204,7 @@ Namespace Reporting
                 ' suffix added next is the only title difference from the LoaCiType 1 block.
                 Dim s1 As String = StringTable.GetString(915476) & _analysis.VarName1 & StringTable.GetString(489786) & _analysis.VarName2
                 s1 = s1 & StringTable.GetString(915525)
-                ReportPrinter.WriteTitle2(s1, 0, _heMode)
+                ReportPrinter.WriteSectionTitle(s1, 0, _heMode)
                 ReportPrinter.ApplyFormatting(_heMode, 0, 0)
                 ReportPrinter.WriteCells(StringTable.GetString(913632) & _analysis.Agr.LmtMultiplier.ToString() & StringTable.GetString(913691), 0, _heMode)
 
@@ -290,7 +290,7 @@ Namespace Reporting
                 _heMode.FirstSectionTitle = 1
                 Dim s1 As String = StringTable.GetString(915476) & _analysis.VarName1 & StringTable.GetString(489786) & _analysis.VarName2
                 s1 = s1 & StringTable.GetString(915570)
-                ReportPrinter.WriteTitle2(s1, 0, _heMode)
+                ReportPrinter.WriteSectionTitle(s1, 0, _heMode)
                 ReportPrinter.ApplyFormatting(_heMode, 0, 0)
                 ReportPrinter.WriteCells(StringTable.GetString(913632) & _analysis.Agr.LmtMultiplier.ToString() & StringTable.GetString(913691), 0, _heMode)
 
@@ -370,7 +370,7 @@ Namespace Reporting
 
                 ReportPrinter.ApplyFormatting(_heMode, 1, 1)
                 _heMode.FirstSectionTitle = 1
-                ReportPrinter.WriteTitle2(StringTable.GetString(915629) & _analysis.VarName1 & StringTable.GetString(489786) & _analysis.VarName2, 0, _heMode)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(915629) & _analysis.VarName1 & StringTable.GetString(489786) & _analysis.VarName2, 0, _heMode)
                 ReportPrinter.ApplyFormatting(_heMode, 0, 0)
                 ReportPrinter.WriteCells(StringTable.GetString(913632) & _analysis.Agr.LmtMultiplier.ToString() & StringTable.GetString(913691), 0, _heMode)
 
@@ -431,7 +431,7 @@ Namespace Reporting
 
                 ReportPrinter.ApplyFormatting(_heMode, 1, 1)
                 _heMode.FirstSectionTitle = 1
-                ReportPrinter.WriteTitle2(StringTable.GetString(916122) & _analysis.VarName1 & StringTable.GetString(489786) & _analysis.VarName2, 0, _heMode)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(916122) & _analysis.VarName1 & StringTable.GetString(489786) & _analysis.VarName2, 0, _heMode)
                 ReportPrinter.ApplyFormatting(_heMode, 0, 0)
                 ReportPrinter.WriteCells(StringTable.GetString(913632) & _analysis.Agr.LmtMultiplier.ToString() & StringTable.GetString(913691), 0, _heMode)
 

@@ -32,7 +32,7 @@ Namespace Reporting
 		'TEST LABEL RULER
 		ReportPrinter.ApplyTabStops(_rulers(1), _document)
 		ReportPrinter.ApplyFormatting(_document, 1, 1)
-		ReportPrinter.WriteTitle2(StringTable.GetString(655586), 0, _document)
+		ReportPrinter.WriteSectionTitle(StringTable.GetString(655586), 0, _document)
 
 		ReportPrinter.ApplyTabStops(ValueRuler, _document)
 		ReportPrinter.WriteBlankLine(_document)
@@ -88,7 +88,7 @@ Namespace Reporting
 					'TEST LABEL RULER
 					ReportPrinter.ApplyTabStops(_rulers(1), _document)
 					ReportPrinter.ApplyFormatting(_document, 1, 1)
-					ReportPrinter.WriteTitle2(StringTable.GetString(655586), 0, _document)
+					ReportPrinter.WriteSectionTitle(StringTable.GetString(655586), 0, _document)
 
 					ReportPrinter.ApplyTabStops(ValueRuler, _document)
 					ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(799926), 0, StringTable.GetString(204463), 0, "", 0, "", 0, StringTable.GetString(898789), 0, _document)

@@ -41,7 +41,7 @@ Partial Friend NotInheritable Class BoxPlotDataBuilder
 					ReportPrinter.WriteTitleBlock(_document)
 					ReportPrinter.ApplyTabStops(_rulers(1), _document)
 					ReportPrinter.ApplyFormatting(_document, 1, 1)
-					ReportPrinter.WriteTitle2(StringTable.GetString(201097), 0, _document)
+					ReportPrinter.WriteSectionTitle(StringTable.GetString(201097), 0, _document)
 					ReportPrinter.WriteBlankLine(_document)
 					
 					'Add column heads

@@ -49,7 +49,7 @@ Namespace Reporting
                     With _document
                         ReportPrinter.ApplyFormatting(_document, 1, 1)
                         Heading = StringTable.GetString(899317)
-                        ReportPrinter.WriteTitle2(Heading, 0, _document)
+                        ReportPrinter.WriteSectionTitle(Heading, 0, _document)
                         ReportPrinter.WriteBlankLine(_document)
                         ReportPrinter.ApplyTabStops(Tabs, _document)
                         ReportPrinter.Invoke("", 0, StringTable.GetString(584088), 0, StringTable.GetString(128886), 0, StringTable.GetString(899368), 0, "", 0, "", 0, _document)
@@ -124,7 +124,7 @@ Namespace Reporting
                     With _document
                         ReportPrinter.ApplyFormatting(_document, 1, 1)
                         Heading = StringTable.GetString(899538)
-                        ReportPrinter.WriteTitle2(Heading, 0, _document)
+                        ReportPrinter.WriteSectionTitle(Heading, 0, _document)
                         ReportPrinter.ApplyTabStops(Tabs, _document)
                         ReportPrinter.ApplyFormatting(_document, 1, 0)
                         ReportPrinter.WriteBlankLine(_document)

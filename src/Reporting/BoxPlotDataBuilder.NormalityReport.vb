@@ -36,7 +36,7 @@ Partial Friend NotInheritable Class BoxPlotDataBuilder
 
             ReportPrinter.ApplyFormatting(_document, 1, 1)
 
-            ReportPrinter.WriteTitle2(StringTable.GetString(905832), 0, _document)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(905832), 0, _document)
             ReportPrinter.WriteBlankLine(_document)
 
             'print notes

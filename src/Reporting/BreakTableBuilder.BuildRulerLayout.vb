@@ -16,7 +16,7 @@ Namespace Reporting
             Call ReportPrinter.ApplyFormatting(Header, 1, 1)
             Call ReportPrinter.ApplyTabStops(_rulers(1), Header)
             Header.FirstSectionTitle = 1
-            Call ReportPrinter.WriteTitle2(StringTable.GetString(1338969), SectionTreeTitle, 0, Header)
+            Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1338969), SectionTreeTitle, 0, Header)
 
             Header.Color = Color.FromArgb(ReportSettings.TitleColor)
             ' Any nonzero setting turns the heading on.

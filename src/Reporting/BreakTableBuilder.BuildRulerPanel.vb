@@ -30,11 +30,11 @@ Partial Friend NotInheritable Class BreakTableBuilder
         Header.FirstSectionTitle = 1
         ' A d outside 1 to 3 writes no section title here and no column headers further down.
         If d = 1 Then
-            ReportPrinter.WriteTitle2(StringTable.GetString(1337786), SectionTreeTitle, 0, Header)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(1337786), SectionTreeTitle, 0, Header)
         ElseIf d = 2 Then
-            ReportPrinter.WriteTitle2(StringTable.GetString(1337841), SectionTreeTitle, 0, Header)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(1337841), SectionTreeTitle, 0, Header)
         ElseIf d = 3 Then
-            ReportPrinter.WriteTitle2(StringTable.GetString(1337950), SectionTreeTitle, 0, Header)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(1337950), SectionTreeTitle, 0, Header)
         End If
 
         Header.Color = Drawing.Color.FromArgb(ReportSettings.TitleColor)

@@ -17,7 +17,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
 		ReportPrinter.ApplyFormatting(Header, 1, 1)
 		ReportPrinter.ApplyTabStops(_rulers(1), Header)
 		Header.FirstSectionTitle = 1
-		ReportPrinter.WriteTitle2(StringTable.GetString(1339499), SectionTreeTitle, 0, Header)
+		ReportPrinter.WriteSectionTitle(StringTable.GetString(1339499), SectionTreeTitle, 0, Header)
 		Header.Color = ReportSettings.SectionColor
 		If ReportSettings.ShowSectionColor <> 0 Then
 			ReportPrinter.WriteCells(StringTable.GetString(37189) & SectionTreeTitle & StringTable.GetString(36888), 0, Header)

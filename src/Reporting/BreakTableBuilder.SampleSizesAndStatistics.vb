@@ -10,7 +10,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
         ReportPrinter.ApplyTabStops(_rulers(1), Header)
         Header.FirstSectionTitle = 1
         'Box Plot
-        ReportPrinter.WriteTitle2(StringTable.GetString(669157), SectionTreeTitle, 0, Header)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(669157), SectionTreeTitle, 0, Header)
         Header.Color = Drawing.Color.FromArgb(ReportSettings.TitleColor)
         If ReportSettings.ShowPlotTitle <> 0 Then
             ReportPrinter.WriteCells(StringTable.GetString(37189) & SectionTreeTitle & StringTable.GetString(36888), 0, Header)

@@ -39,7 +39,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
         'Sets the first title on or off (1 = On, 0 = Off)
         Header.FirstSectionTitle = 1
 
-        ReportPrinter.WriteTitle2(StringTable.GetString(1340242), SectionTreeTitle, 0, Header)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(1340242), SectionTreeTitle, 0, Header)
 
         'Sets the font type, size, and color
         Header.Color = Color.FromArgb(ReportSettings.TextColor)

@@ -96,9 +96,9 @@ Partial Friend NotInheritable Class ContourGridBuilder
         ReportPrinter.ApplyFormatting(HeSeriesData, 1, 1)
         '        *  DETERMINE TITLE FOR X AXIS. 
         If ColumnCount = 1 Then
-            ReportPrinter.WriteTitle2(_messages(73), 0, HeSeriesData) '     X LABEL
+            ReportPrinter.WriteSectionTitle(_messages(73), 0, HeSeriesData) '     X LABEL
         Else
-            ReportPrinter.WriteTitle2(_messages(73) & StringTable.GetString(50054) & _messages(10), 0, HeSeriesData) '     X LABEL
+            ReportPrinter.WriteSectionTitle(_messages(73) & StringTable.GetString(50054) & _messages(10), 0, HeSeriesData) '     X LABEL
         End If
         ReportPrinter.ApplyTabStops(Rulers(7), HeSeriesData) '   NONBOLD.RST
         ' -1 is True in Visual Basic.

@@ -68,7 +68,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
         Num2 = 1 : Num1 = 1
         ReportPrinter.ApplyFormatting(HeSeriesData, Num2, Num1)
         HeSeriesData.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(_messages(74), 0, HeSeriesData)
+        ReportPrinter.WriteSectionTitle(_messages(74), 0, HeSeriesData)
         ReportPrinter.ApplyTabStops(Rulers(11), HeSeriesData)
         Num2 = 1 : Num1 = 0
         ReportPrinter.ApplyFormatting(HeSeriesData, Num2, Num1)
@@ -104,7 +104,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
         Dim num2 As Integer = 1
         ReportPrinter.ApplyFormatting(HeSeriesData, num1, num2)
         HeSeriesData.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(_messages(31), 0, HeSeriesData)
+        ReportPrinter.WriteSectionTitle(_messages(31), 0, HeSeriesData)
         Dim j, i As Integer
         j = 94 : i = 31
         ReportPrinter.AddSectionEntry(j, i, SecondaryOffset, Sections)
@@ -121,7 +121,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
         Num2 = 1 : Num1 = 1
         ReportPrinter.ApplyFormatting(HeSeriesData, Num2, Num1)
         HeSeriesData.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(_messages(36), 0, HeSeriesData)
+        ReportPrinter.WriteSectionTitle(_messages(36), 0, HeSeriesData)
 
         ' The header has one column per value of OffsetEnd, and anything above 5 gets all six
         ' columns.

@@ -10,9 +10,9 @@ Partial Friend NotInheritable Class ContourGridBuilder
         ' One series and several use different titles, and the same split picks the limits in
         ' WriteBody.
         If SeriesCount = 1 Then
-            ReportPrinter.WriteTitle2(_messages(65), 0, HeSeriesData)
+            ReportPrinter.WriteSectionTitle(_messages(65), 0, HeSeriesData)
         Else
-            ReportPrinter.WriteTitle2(_messages(91), 0, HeSeriesData)
+            ReportPrinter.WriteSectionTitle(_messages(91), 0, HeSeriesData)
         End If
         ReportPrinter.ApplyTabStops(Rulers(7), HeSeriesData)
         ' The first heading row is written without underline and the second with it, so only the
@@ -76,9 +76,9 @@ Partial Friend NotInheritable Class ContourGridBuilder
         ' appended.
         If PointCount = 1 Then
 
-            ReportPrinter.WriteTitle2(_messages(64), 0, HeSeriesData)
+            ReportPrinter.WriteSectionTitle(_messages(64), 0, HeSeriesData)
         Else
-            ReportPrinter.WriteTitle2(_messages(64) + StringTable.GetString(50054) + _messages(10), 0, HeSeriesData)
+            ReportPrinter.WriteSectionTitle(_messages(64) + StringTable.GetString(50054) + _messages(10), 0, HeSeriesData)
         End If
         ReportPrinter.ApplyTabStops(Rulers(7), HeSeriesData)
         HeSeriesData.Underline = 0

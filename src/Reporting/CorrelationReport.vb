@@ -491,7 +491,7 @@ FatalError:
                     ReportPrinter.WriteTitleBlock(he)
                     ReportPrinter.ApplyTabStops(rulers(1), he)
                     ReportPrinter.ApplyFormatting(he, 1, 1)
-                    ReportPrinter.WriteTitle2(Title(13), 0, he)
+                    ReportPrinter.WriteSectionTitle(Title(13), 0, he)
                     ReportPrinter.ApplyTabStops(rulers(3), he)
                     ReportPrinter.WriteCells("", 0, Title(14), 0, Title(15), 0, Title(16), 0, he)
                     ReportPrinter.ApplyTabStops(rulers(4), he)
@@ -636,9 +636,9 @@ FatalError:
                         ReportPrinter.ApplyTabStops(rulers(1), he)
                         ReportPrinter.ApplyFormatting(he, 1, 1)
                         If tableType = 1 Then
-                            ReportPrinter.WriteTitle2(Title(27), 0, he)
+                            ReportPrinter.WriteSectionTitle(Title(27), 0, he)
                         Else
-                            ReportPrinter.WriteTitle2(Title(28), 0, he)
+                            ReportPrinter.WriteSectionTitle(Title(28), 0, he)
                         End If
                         ReportPrinter.ApplyTabStops(rulers(5), he)
                         ReDim cellValues(7)
@@ -703,7 +703,7 @@ FatalError:
                         ReportPrinter.WriteTitleBlock(he)
                         ReportPrinter.ApplyTabStops(rulers(1), he)
                         ReportPrinter.ApplyFormatting(he, 1, 1)
-                        ReportPrinter.WriteTitle2(Title(29) & StringTable.GetString(50054) & itemLabels(loopIndex), 0, he)
+                        ReportPrinter.WriteSectionTitle(Title(29) & StringTable.GetString(50054) & itemLabels(loopIndex), 0, he)
                         ReportPrinter.ApplyTabStops(rulers(7), he)
                         ReportPrinter.Invoke("", 0, "", 0, Title(33), 0, Title(34), 0, Title(32), 0, he)
                         ReportPrinter.Invoke(Title(30), 0, Title(31), 0, Title(32), 0, Title(32), 0, Title(35), 0, he)

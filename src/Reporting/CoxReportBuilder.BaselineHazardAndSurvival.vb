@@ -41,7 +41,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
                 ReportPrinter.WriteTitleBlock(_document)
                 ReportPrinter.ApplyTabStops(_rulers(9), _document)
                 ReportPrinter.ApplyFormatting(_document, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(865983), 0, _document)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(865983), 0, _document)
 
                 ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(802546), 0, StringTable.GetString(166081), 0 _
                                        , StringTable.GetString(100926), 0, StringTable.GetString(958939), 0 _
@@ -144,7 +144,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
 
                         'add title to the Rich Textbox Notes
                         NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(876438))
-                        ReportPrinter.WriteTitle2(StringTable.GetString(876438), 0, _document)
+                        ReportPrinter.WriteSectionTitle(StringTable.GetString(876438), 0, _document)
 
                         ReportPrinter.ApplyTabStops(_rulers(15), _document)
 

@@ -74,10 +74,10 @@ Namespace Reporting
                             Call ReportPrinter.ApplyFormatting(_document, 1, 1)
                             If _reportMode = 1 Then
                                 Call NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(876529))
-                                Call ReportPrinter.WriteTitle2(StringTable.GetString(876529), 0, _document)
+                                Call ReportPrinter.WriteSectionTitle(StringTable.GetString(876529), 0, _document)
                             Else
                                 Call NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(876643))
-                                Call ReportPrinter.WriteTitle2(StringTable.GetString(876643), 0, _document)
+                                Call ReportPrinter.WriteSectionTitle(StringTable.GetString(876643), 0, _document)
                             End If
                             Call ReportPrinter.ApplyTabStops(_rulers(16), _document)
 

@@ -21,7 +21,7 @@ Namespace Reporting
 					ProgressReporter.DoEvents()
 					ReportPrinter.ApplyTabStops(_rulers(1), _document)
 					ReportPrinter.ApplyFormatting(_document, 1, 1)
-					ReportPrinter.WriteTitle2(StringTable.GetString(865220), 0, _document)
+					ReportPrinter.WriteSectionTitle(StringTable.GetString(865220), 0, _document)
 					ReportPrinter.ApplyTabStops(_rulers(8), _document)
 
 					ReportPrinter.Invoke(StringTable.GetString(840588), 0, StringTable.GetString(840588), 0, StringTable.GetString(843027), 0, StringTable.GetString(647241), 0, StringTable.GetString(647241), 0, _document)
@@ -95,7 +95,7 @@ Namespace Reporting
 			ReportPrinter.ApplyFormatting(_document, 1, 1)
 			_document.FirstSectionTitle = 1
 
-			ReportPrinter.WriteTitle2(StringTable.GetString(867446), 0, _document)
+			ReportPrinter.WriteSectionTitle(StringTable.GetString(867446), 0, _document)
 			ReportPrinter.ApplyFormatting(_document, 0, 0)
 			_outputFileName = StringTable.GetString(959490) & _outputFileName & StringTable.GetString(561758)
 			ReportPrinter.WriteCells(_outputFileName, 0, _document)

@@ -70,7 +70,7 @@ Namespace Reporting
                         ReportPrinter.WriteTitleBlock(_document)
                         ReportPrinter.ApplyTabStops(_rulers(1), _document)
                         ReportPrinter.ApplyFormatting(_document, 1, 1)
-                        ReportPrinter.WriteTitle2(StringTable.GetString(858426), 0, _document)
+                        ReportPrinter.WriteSectionTitle(StringTable.GetString(858426), 0, _document)
 
                         ReportPrinter.AddSectionEntry(16, 16, _sectionCount, _sections)
 

@@ -76,7 +76,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
 
                 ' The same string is sent to the notes panel and written as the page title.
                 NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(876586))
-                ReportPrinter.WriteTitle2(StringTable.GetString(876586), 0, _document)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(876586), 0, _document)
 
                 ReportPrinter.ApplyTabStops(_rulers(16), _document)
 
@@ -159,7 +159,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
                 ReportPrinter.ApplyFormatting(_document, 1, 1)
 
                 NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(958799))
-                ReportPrinter.WriteTitle2(StringTable.GetString(865948), 0, _document)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(865948), 0, _document)
 
                 ReportPrinter.ApplyTabStops(_rulers(16), _document)
 

@@ -36,7 +36,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
             Call ReportPrinter.ApplyTabStops(_rulers(1), _document)
             Call ReportPrinter.ApplyFormatting(_document, 1, 1)
 
-            Call ReportPrinter.WriteTitle2(StringTable.GetString(839506), 0, _document)
+            Call ReportPrinter.WriteSectionTitle(StringTable.GetString(839506), 0, _document)
             Call ReportPrinter.ApplyTabStops(_rulers(5), _document)
             Call ReportPrinter.WriteRow("", 0, StringTable.GetString(201726), 0, StringTable.GetString(416322) + _analysis.ConfidenceText + StringTable.GetString(29085), 0, StringTable.GetString(416393) + _analysis.ConfidenceText + StringTable.GetString(29085), 0, StringTable.GetString(884549), 0, StringTable.GetString(416322), 0, StringTable.GetString(416393), 0, _document)
             Call ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, StringTable.GetString(824648), 0, _analysis.ConfidenceText + StringTable.GetString(912713), 0, _analysis.ConfidenceText + StringTable.GetString(912713), 0, _document)

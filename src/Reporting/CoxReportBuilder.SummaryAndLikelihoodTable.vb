@@ -13,7 +13,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
 
         Call ReportPrinter.ApplyFormatting(_document, 1, 1)
         _document.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(StringTable.GetString(857271), 0, _document)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(857271), 0, _document)
 
         Call ReportPrinter.AddSectionEntry(16, 16, _sectionCount, _sections)
         ReportPrinter.ApplyTabStops(_rulers(11), _document)
@@ -94,7 +94,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
                 ReportPrinter.WriteTitleBlock(_document)
                 ReportPrinter.ApplyTabStops(_rulers(13), _document)
                 ReportPrinter.ApplyFormatting(_document, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(866320), 0, _document)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(866320), 0, _document)
 
                 ReportPrinter.ApplyFormatting(_document, 1, 1)
                 ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(959378), 0, "", 0, "", 0, _document)

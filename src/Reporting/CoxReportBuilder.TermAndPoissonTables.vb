@@ -22,7 +22,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
                 ReportPrinter.WriteTitleBlock(_document)
                 ReportPrinter.ApplyTabStops(_rulers(14), _document)
                 ReportPrinter.ApplyFormatting(_document, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(866377), 0, _document)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(866377), 0, _document)
                 ReportPrinter.ApplyFormatting(_document, 1, 1)
                 ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(647241), 0, StringTable.GetString(959441), 0, "", 0, _document)
                 ReportPrinter.Invoke(StringTable.GetString(950907), 0, "", 0, StringTable.GetString(843027), 0, StringTable.GetString(959460), 0, StringTable.GetString(959395), 0, "", 0, _document)
@@ -99,7 +99,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
                 ProgressReporter.DoEvents()
                 ReportPrinter.ApplyTabStops(_rulers(1), _document)
                 ReportPrinter.ApplyFormatting(_document, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(865157), 0, _document)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(865157), 0, _document)
                 ReportPrinter.ApplyTabStops(_rulers(10), _document)
                 ReportPrinter.WriteRow("", 0, "", 0, _
                            StringTable.GetString(808561), 0, StringTable.GetString(808561), 0, StringTable.GetString(843027), 0, _

@@ -28,7 +28,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
                 ReportPrinter.ApplyTabStops(_rulers(1), _document)
 
                 ReportPrinter.ApplyFormatting(_document, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(865809), 0, _document)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(865809), 0, _document)
                 ReportPrinter.ApplyTabStops(_rulers(3), _document)
                 ReportPrinter.WriteRow("", 0, StringTable.GetString(201726), 0, "", 0, StringTable.GetString(884549), 0, "", 0, "", 0, StringTable.GetString(50054), 0, _document)
 

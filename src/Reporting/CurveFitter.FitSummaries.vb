@@ -23,7 +23,7 @@ Partial Friend NotInheritable Class CurveFitter
                 ReportPrinter.WriteTitleBlock(TableFormat)
                 ReportPrinter.ApplyTabStops(RulerTypes(1), TableFormat)
                 ReportPrinter.ApplyFormatting(TableFormat, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(812042), 0, TableFormat)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(812042), 0, TableFormat)
                 ReportPrinter.WriteBlankLine(TableFormat)
                 ReportPrinter.ApplyFormatting(TableFormat, 0, 0)
                 ' Seven stops, 1.2 apart after the first: 0.5, 1.5, 2.7 up to 7.5. The heading
@@ -81,7 +81,7 @@ Partial Friend NotInheritable Class CurveFitter
                 ReportPrinter.WriteTitleBlock(TableFormat)
                 ReportPrinter.ApplyTabStops(RulerTypes(1), TableFormat)
                 ReportPrinter.ApplyFormatting(TableFormat, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(1073769), 0, TableFormat)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(1073769), 0, TableFormat)
                 ReportPrinter.WriteBlankLine(TableFormat)
                 ReportPrinter.ApplyFormatting(TableFormat, 0, 0)
                 ReportPrinter.SetRulerSixTabStops(RulerTypes(2), 7, 0.5, 1.5, 2.7, 3.9, 5.1, 6.3, 7.5, 0, 1, 1, 1, 1, 1, 1)

@@ -23,7 +23,7 @@ Partial Friend NotInheritable Class CurveFitter
             ReportPrinter.ApplyTabStops(RulerTypes(3), TableFormat)
             ReportPrinter.ApplyFormatting(TableFormat, 1, 1)
             TableFormat.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(718396), 0, TableFormat)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(718396), 0, TableFormat)
 
             ReportPrinter.WriteCells(StringTable.GetString(556896), 0, StringTable.GetString(119935), 0, StringTable.GetString(894883), 0, StringTable.GetString(1073951), 0, TableFormat)
             ReportPrinter.WriteCells(StringTable.GetString(556896), 0, StringTable.GetString(797856), 0, StringTable.GetString(799939), 0, StringTable.GetString(799939), 0, TableFormat)
@@ -77,7 +77,7 @@ Partial Friend NotInheritable Class CurveFitter
 
         ReportPrinter.ApplyFormatting(TableFormat, 1, 1)
         TableFormat.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(StringTable.GetString(1073966), 0, TableFormat)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(1073966), 0, TableFormat)
         ReportPrinter.ApplyFormatting(TableFormat, 0, 0)
 
         ReportPrinter.AddSectionEntry(144, 4, SectionRowCount, SectionList)

@@ -14,7 +14,7 @@ Namespace Reporting
             Dim TS As Double
             ReportPrinter.ApplyFormatting(TableFormat, 1, 1)
             TableFormat.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(857271), 0, TableFormat)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(857271), 0, TableFormat)
             ReportPrinter.WriteBlankLine(TableFormat)
             ReportPrinter.ApplyFormatting(TableFormat, 0, 0)
             ReportPrinter.AddSectionEntry(144, 4, SectionRowCount, SectionList)
@@ -63,7 +63,7 @@ Namespace Reporting
             Dim PrValue, Pvalue As Double
             ReportPrinter.ApplyFormatting(TableFormat, 1, 1)
             TableFormat.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(865809), 0, TableFormat)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(865809), 0, TableFormat)
             ReportPrinter.WriteBlankLine(TableFormat)
             ReportPrinter.ApplyFormatting(TableFormat, 0, 0)
             ReportPrinter.AddSectionEntry(144, 4, SectionRowCount, SectionList)

@@ -22,7 +22,7 @@ Namespace Reporting
                     ReportPrinter.WriteTitleBlock(Report)
                     ReportPrinter.ApplyTabStops(Rulers(1), Report)
                     ReportPrinter.ApplyFormatting(Report, 1, 1)
-                    ReportPrinter.WriteTitle2(Messages(15), 0, Report)
+                    ReportPrinter.WriteSectionTitle(Messages(15), 0, Report)
                     ReportPrinter.WriteBlankLine(Report)
                     ReportPrinter.ApplyFormatting(Report, 0, 0)
                     ReportPrinter.ApplyTabStops(Rulers(2), Report)
@@ -56,7 +56,7 @@ Namespace Reporting
             ReportPrinter.WriteTitleBlock(Report)
             ReportPrinter.ApplyTabStops(Rulers(1), Report)
             ReportPrinter.ApplyFormatting(Report, 1, 1)
-            ReportPrinter.WriteTitle2(Messages(13), 0, Report)
+            ReportPrinter.WriteSectionTitle(Messages(13), 0, Report)
             ReportPrinter.WriteBlankLine(Report)
             ReDim labels(4)
             For StepIndex = 1 To 4

@@ -22,7 +22,7 @@ Namespace Reporting
             ReportPrinter.ApplyTabStops(Rulers(1), Report)
             ReportPrinter.ApplyFormatting(Report, 1, 1)
             Report.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(865809), 0, Report)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(865809), 0, Report)
             ReportPrinter.WriteBlankLine(Report)
             ReportPrinter.AddSectionEntry(144, 4, SectionTotal, Sections)
             ReportPrinter.ApplyTabStops(Rulers(2), Report)

@@ -18,7 +18,7 @@ Namespace Reporting
             ' The grouping variable and this group's label are added only when there is more than
             ' one grouping level; with a single level the title is the plain heading.
             line = StringTable.GetString(714213) & If(Regression.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(CStr(Regression.GroupingLabels(d)), False), "")
-            ReportPrinter.WriteTitle2(line, 0, Document)
+            ReportPrinter.WriteSectionTitle(line, 0, Document)
             ReportPrinter.ApplyTabStops(Rulers(4), Document)
             ReportPrinter.ApplyFormatting(Document, 1, 0)
 
@@ -82,7 +82,7 @@ Namespace Reporting
 
             Document.FirstSectionTitle = 1
             line = StringTable.GetString(634084) & If(Regression.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(CStr(Regression.GroupingLabels(d)), False), "")
-            ReportPrinter.WriteTitle2(line, 0, Document)
+            ReportPrinter.WriteSectionTitle(line, 0, Document)
             ReportPrinter.ApplyFormatting(Document, 0, 0)
 
             ReportPrinter.WriteBlankLine(Document)

@@ -26,7 +26,7 @@ Namespace Reporting
 			Else
 				groupText = StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(CStr(Regression.GroupingLabels(d)), False)
 			End If
-			Call ReportPrinter.WriteTitle2(title & groupText, 0, Document)
+			Call ReportPrinter.WriteSectionTitle(title & groupText, 0, Document)
 			Call ReportPrinter.ApplyTabStops(Rulers(3), Document)
 			Call ReportPrinter.ApplyFormatting(Document, 1, 0)
 			Call ReportPrinter.Invoke(StringTable.GetString(892831), 0, StringTable.GetString(340985), 0, StringTable.GetString(714068), 0, StringTable.GetString(119935), 0, "", 0, "", 0, Document)

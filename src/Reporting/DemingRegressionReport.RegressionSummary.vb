@@ -28,7 +28,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
 
 		ReportPrinter.ApplyFormatting(Document, 1, 1)
 		Document.FirstSectionTitle = 1
-		ReportPrinter.WriteTitle2(StringTable.GetString(634084) & If(Regression.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(CStr(Regression.GroupingLabels(d)), False), ""), 0, Document)
+		ReportPrinter.WriteSectionTitle(StringTable.GetString(634084) & If(Regression.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(CStr(Regression.GroupingLabels(d)), False), ""), 0, Document)
 
 		Call ReportPrinter.WriteBlankLine(Document)
 		ReportPrinter.ApplyTabStops(Rulers((1)), Document)

@@ -33,7 +33,7 @@ Partial Friend NotInheritable Class DemingRegressionReport2
 			s2 = StringTable.GetString(920663) & _groupColumnName & StringTable.GetString(567839) & ValueFormatter.FormatLabel(CStr(_regression.GroupingLabels(d)), False)
 		End If
 		
-		ReportPrinter.WriteTitle2(s & s2, 0, _textDocument)
+		ReportPrinter.WriteSectionTitle(s & s2, 0, _textDocument)
 		ReportPrinter.WriteBlankLine(_textDocument)
 		
 		ReDim Values(9)
@@ -137,7 +137,7 @@ Partial Friend NotInheritable Class DemingRegressionReport2
 			s2 = StringTable.GetString(920663) & _groupColumnName & StringTable.GetString(567839) & ValueFormatter.FormatLabel(CStr(_regression.GroupingLabels(d)), False)
 		End If
 		
-		ReportPrinter.WriteTitle2(s & s2, 0, _textDocument)
+		ReportPrinter.WriteSectionTitle(s & s2, 0, _textDocument)
 		ReportPrinter.WriteBlankLine(_textDocument)
 		
 		ReDim Values(9)

@@ -27,7 +27,7 @@ Namespace Reporting
                 StringTable.GetString(567839) +
                 ValueFormatter.FormatLabel(CType(_regression.GroupingLabels(d), String), False)
             End If
-            ReportPrinter.WriteTitle2((strText & strLabels), 0, _textDocument)
+            ReportPrinter.WriteSectionTitle((strText & strLabels), 0, _textDocument)
             ReportPrinter.WriteBlankLine(_textDocument)
 
             Dim groupdata() As Regression.DemingRegGroupType
@@ -144,7 +144,7 @@ Namespace Reporting
                                 StringTable.GetString(567839) +
                                 ValueFormatter.FormatLabel(CType(_regression.GroupingLabels(d), String), False)
                 End If
-                ReportPrinter.WriteTitle2(strText & strLabels, 0, _textDocument)
+                ReportPrinter.WriteSectionTitle(strText & strLabels, 0, _textDocument)
             End With
 
             ReportPrinter.ApplyFormatting(_textDocument, 0, 0)

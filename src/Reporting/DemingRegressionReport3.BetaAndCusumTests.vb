@@ -27,7 +27,7 @@ Namespace Reporting
                 T = StringTable.GetString(920663) & GroupVarName & StringTable.GetString(567839) & _
                     ValueFormatter.FormatLabel(CStr(Analysis.GroupingLabels(GroupIndex)), False)
             End If
-            Call ReportPrinter.WriteTitle2(Title & T, 0, OutputDocument)
+            Call ReportPrinter.WriteSectionTitle(Title & T, 0, OutputDocument)
             Call ReportPrinter.WriteBlankLine(OutputDocument)
             ' These ten values go to ApplyRulerPreset to build ruler B, which then sets the tab
             ' stops for the table below.
@@ -96,7 +96,7 @@ Namespace Reporting
             Call ReportPrinter.WriteBlankLine(OutputDocument)
 
             Call ReportPrinter.ApplyFormatting(OutputDocument, 1, 1)
-            Call ReportPrinter.WriteTitle2(StringTable.GetString(1180232), 0, OutputDocument)
+            Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1180232), 0, OutputDocument)
             Call ReportPrinter.ApplyFormatting(OutputDocument, 0, 0)
             Call ReportPrinter.WriteBlankLine(OutputDocument)
             Call ReportPrinter.WriteCells(StringTable.GetString(1180299), 0, OutputDocument)
@@ -134,7 +134,7 @@ Namespace Reporting
                 T = StringTable.GetString(920663) & GroupVarName & StringTable.GetString(567839) & _
                     ValueFormatter.FormatLabel(CStr(Analysis.GroupingLabels(GroupIndex)), False)
             End If
-            Call ReportPrinter.WriteTitle2(S & T, 0, OutputDocument)
+            Call ReportPrinter.WriteSectionTitle(S & T, 0, OutputDocument)
             Call ReportPrinter.WriteBlankLine(OutputDocument)
             W(0) = 0
             W(1) = 0.5

@@ -20,7 +20,7 @@ Partial Friend NotInheritable Class DemingRegressionReport3
             s2 = StringTable.GetString(xsi2) & GroupVarName & StringTable.GetString(567839) & ValueFormatter.QuoteText(CStr(Analysis.GroupingLabels(d)), False)
         End If
 
-        ReportPrinter.WriteTitle2(s & s2, 0, OutputDocument)
+        ReportPrinter.WriteSectionTitle(s & s2, 0, OutputDocument)
         ReportPrinter.WriteBlankLine(OutputDocument)
         Dim TauRuler As ReportTypes.RulerType
         Dim TauWidths() As Double = {0.0#, 0.5#, 1.2#, 1.2#, 1.1#, 1.0#, 1.0#, 0.2#, 0.4#, 0.2#}
@@ -88,7 +88,7 @@ Partial Friend NotInheritable Class DemingRegressionReport3
             s2 = StringTable.GetString(xsi2) & GroupVarName & StringTable.GetString(567839) & ValueFormatter.QuoteText(CStr(Analysis.GroupingLabels(d)), False)
         End If
 
-        ReportPrinter.WriteTitle2(s & s2, 0, OutputDocument)
+        ReportPrinter.WriteSectionTitle(s & s2, 0, OutputDocument)
         ReportPrinter.ApplyFormatting(OutputDocument, 0, 0)
         ReportPrinter.WriteBlankLine(OutputDocument)
         ReportPrinter.WriteCells(StringTable.GetString(1179346), 0, OutputDocument)

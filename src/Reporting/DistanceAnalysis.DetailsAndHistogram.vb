@@ -10,7 +10,7 @@ Namespace Reporting
 			ProgressReporter.DoEvents()
 			ReportPrinter.ApplyTabStops(_rulers(1), _heWriter)
 			ReportPrinter.ApplyFormatting(_heWriter, 1, 1)
-			ReportPrinter.WriteTitle2(_messages(40), 0, _heWriter)
+			ReportPrinter.WriteSectionTitle(_messages(40), 0, _heWriter)
 			ReportPrinter.ApplyTabStops(_rulers(4), _heWriter)
 			' In plot mode 0 there are six columns including residual and percent error, and in
 			' the other mode there are four. These must match the rows written below.
@@ -163,7 +163,7 @@ Namespace Reporting
 			ReportPrinter.WriteTitleBlock(_heWriter)
 			ReportPrinter.ApplyTabStops(_rulers(1), _heWriter)
 			ReportPrinter.ApplyFormatting(_heWriter, 1, 1)
-			ReportPrinter.WriteTitle2(_messages(50), 0, _heWriter)
+			ReportPrinter.WriteSectionTitle(_messages(50), 0, _heWriter)
 			ReportPrinter.ApplyTabStops(_rulers(8), _heWriter)
 			ReportPrinter.Invoke(_messages(54), 0, _messages(45), 0, "", 0, _messages(53), 0, _messages(9), 0, _heWriter)
 			ReportPrinter.Invoke(_messages(55), 0, _messages(47), 0, _messages(19), 0, _messages(51), 0, _messages(52), 0, _heWriter)

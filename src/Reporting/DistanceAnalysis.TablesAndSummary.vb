@@ -66,7 +66,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
         ReportPrinter.ApplyTabStops(_rulers(1), _heWriter)
 
         ReportPrinter.ApplyFormatting(_heWriter, 1, 1)
-        ReportPrinter.WriteTitle2(_messages(15), 0, _heWriter)
+        ReportPrinter.WriteSectionTitle(_messages(15), 0, _heWriter)
 
         ReportPrinter.ApplyTabStops(_rulers(5), _heWriter)
 
@@ -146,7 +146,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
         ReportPrinter.WriteTitleBlock(_heWriter)
         ReportPrinter.ApplyTabStops(_rulers(1), _heWriter)
         ReportPrinter.ApplyFormatting(_heWriter, 1, 1)
-        ReportPrinter.WriteTitle2(_messages(22), 0, _heWriter)
+        ReportPrinter.WriteSectionTitle(_messages(22), 0, _heWriter)
 
         ReportPrinter.ApplyTabStops(_rulers(2), _heWriter)
         ReportPrinter.WriteCells(_messages(54), 0, _messages(17), 0, "", 0, _messages(20), 0, _heWriter)

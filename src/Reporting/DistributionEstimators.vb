@@ -158,7 +158,7 @@ Module DistributionEstimators
         ' The message is built and returned through message either way; only a printFlag of 0
         ' writes the title.
         If printFlag = 0 Then
-            ReportPrinter.WriteTitle2(message, 0, headingType)
+            ReportPrinter.WriteSectionTitle(message, 0, headingType)
         End If
     End Sub
 

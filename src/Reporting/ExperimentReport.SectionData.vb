@@ -10,7 +10,7 @@ Partial Friend NotInheritable Class ExperimentReport
 		ReportSettings.PageLayout.OutputWidth = 12
 		ReportPrinter.ApplyFormatting(Writer, 1, 1)
 		Writer.FirstSectionTitle = 1
-		ReportPrinter.WriteTitle2(Titles(5) & Factors(1).VarName, 0, Writer)
+		ReportPrinter.WriteSectionTitle(Titles(5) & Factors(1).VarName, 0, Writer)
 		ReportPrinter.AddSectionEntry(1, 5, [Option], Sections)
 		ReportPrinter.WriteBlankLine(Writer)
 		ReportPrinter.ApplyTabStops(Rulers(2), Writer)

@@ -6,7 +6,7 @@ Partial Friend NotInheritable Class ExperimentReport
         ReportPrinter.WriteTitleBlock(Writer)
         ReportPrinter.ApplyFormatting(Writer, 1, 1)
         Writer.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(Titles(3), 0, Writer)
+        ReportPrinter.WriteSectionTitle(Titles(3), 0, Writer)
         ReportPrinter.AddSectionEntry(1, 3, [Option], Sections)
         ReportPrinter.WriteBlankLine(Writer)
         ReportPrinter.ApplyTabStops(Rulers(5), Writer)
@@ -82,7 +82,7 @@ Partial Friend NotInheritable Class ExperimentReport
 
         ReportPrinter.ApplyFormatting(Writer, 1, 1)
         Writer.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(Titles(4) & StringTable.GetString(50054) & Factors(1).VarName, 0, Writer)
+        ReportPrinter.WriteSectionTitle(Titles(4) & StringTable.GetString(50054) & Factors(1).VarName, 0, Writer)
         ReportPrinter.AddSectionEntry(1, 4, [Option], Sections)
         ReportPrinter.WriteBlankLine(Writer)
 

@@ -77,7 +77,7 @@ Namespace Reporting
                             ReportPrinter.WriteTitleBlock(Writer)
                             ReportPrinter.ApplyFormatting(Writer, 1, 1)
                             Writer.FirstSectionTitle = 1
-                            ReportPrinter.WriteTitle2(Titles(11) & FactorsByIndex(FactorBIndex).VarName & StringTable.GetString(560761) & FactorsByIndex(FactorAIndex).VarName & StringTable.GetString(560761) & FactorsByIndex(ThirdFactorIndex).VarName & StringTable.GetString(920663) & Factors(1).VarName, 0, Writer)
+                            ReportPrinter.WriteSectionTitle(Titles(11) & FactorsByIndex(FactorBIndex).VarName & StringTable.GetString(560761) & FactorsByIndex(FactorAIndex).VarName & StringTable.GetString(560761) & FactorsByIndex(ThirdFactorIndex).VarName & StringTable.GetString(920663) & Factors(1).VarName, 0, Writer)
                             Call ReportPrinter.AddSectionEntry(1, 11, [Option], Sections)
                             Call ReportPrinter.WriteBlankLine(Writer)
 
@@ -110,12 +110,12 @@ Namespace Reporting
             ReportPrinter.WriteTitleBlock(Writer)
             ReportPrinter.ApplyFormatting(Writer, 1, 1)
             Writer.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(Titles(12), 0, Writer)
+            ReportPrinter.WriteSectionTitle(Titles(12), 0, Writer)
             Call ReportPrinter.AddSectionEntry(1, 12, [Option], Sections)
             Call ReportPrinter.WriteBlankLine(Writer)
 
             Writer.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(1021952), 0, Writer)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(1021952), 0, Writer)
             ReportPrinter.ApplyFormatting(Writer, 0, 0)
 
             ReportPrinter.ApplyTabStops(Rulers(5), Writer)

@@ -15,7 +15,7 @@ Partial Friend NotInheritable Class ExperimentReport
 		Call ReportPrinter.WriteTitleBlock(Writer)
 		Call ReportPrinter.ApplyFormatting(Writer, 1, 1)
 		Writer.FirstSectionTitle = 1
-		Call ReportPrinter.WriteTitle2(Titles(6) & ReportSettings.Columns(FactorIndex), 0, Writer)
+		Call ReportPrinter.WriteSectionTitle(Titles(6) & ReportSettings.Columns(FactorIndex), 0, Writer)
 		Call ReportPrinter.AddSectionEntry(1, 6, [Option], Sections)
 		Call ReportPrinter.WriteBlankLine(Writer)
 

@@ -10,7 +10,7 @@ Partial Friend NotInheritable Class ExperimentReport
 		Call ReportPrinter.ApplyFormatting(Writer, 1, 1)
 		Call ReportPrinter.ApplyTabStops(Rulers(2), Writer)
 		Writer.FirstSectionTitle = 1
-		Call ReportPrinter.WriteTitle2(Titles(7), 0, Writer)
+		Call ReportPrinter.WriteSectionTitle(Titles(7), 0, Writer)
 		Call ReportPrinter.AddSectionEntry(1, 7, [Option], Sections)
 		Call ReportPrinter.ApplyFormatting(Writer, 0, 0)
 

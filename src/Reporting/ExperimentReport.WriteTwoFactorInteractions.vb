@@ -53,7 +53,7 @@ Partial Friend NotInheritable Class ExperimentReport
                     ReportPrinter.ApplyFormatting(Writer, 1, 1)
                     Writer.FirstSectionTitle = 1
 
-                    ReportPrinter.WriteTitle2("Residual = " & FactorsByIndex(FactorBIndex).VarName & " - " & FactorsByIndex(FactorAIndex).VarName & " - " & Factors(1).VarName, 0, Writer)
+                    ReportPrinter.WriteSectionTitle("Residual = " & FactorsByIndex(FactorBIndex).VarName & " - " & FactorsByIndex(FactorAIndex).VarName & " - " & Factors(1).VarName, 0, Writer)
 
                     ReportPrinter.AddSectionEntry(1, 10, [Option], Sections)
                     ReportPrinter.WriteBlankLine(Writer)

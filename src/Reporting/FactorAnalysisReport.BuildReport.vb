@@ -100,7 +100,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
 
                 'Section and page title on one line
                 ReportPrinter.ApplyFormatting(Document, 1, 1)
-                ReportPrinter.WriteTitle2(Messages(27), 0, Document)
+                ReportPrinter.WriteSectionTitle(Messages(27), 0, Document)
                 'Underlines Heading
                 ReportPrinter.ApplyTabStops(Rulers(4), Document)
 
@@ -207,7 +207,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
 
                 'Section and page title on one line.
                 ReportPrinter.ApplyFormatting(Document, 1, 1)
-                ReportPrinter.WriteTitle2(Messages(51), 0, Document)
+                ReportPrinter.WriteSectionTitle(Messages(51), 0, Document)
                 ReportPrinter.WriteBlankLine(Document)
                 'Heading on first line of each page.
                 ReportPrinter.ApplyTabStops(Rulers(3), Document)

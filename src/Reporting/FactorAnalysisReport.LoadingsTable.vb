@@ -35,7 +35,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
 
                     Call ReportPrinter.ApplyFormatting(Document, 1, 1)
 
-                    Call ReportPrinter.WriteTitle2(Messages(35), 0, Document)
+                    Call ReportPrinter.WriteSectionTitle(Messages(35), 0, Document)
                     Call ReportPrinter.WriteBlankLine(Document)
 
                     Call ReportPrinter.ApplyTabStops(Rulers(2), Document)

@@ -51,7 +51,7 @@ Namespace Reporting
             Call ReportPrinter.ApplyTabStops(Rulers(1), HeType)
             Call ReportPrinter.ApplyFormatting(HeType, 1, 1)
             HeType.FirstSectionTitle = 1
-            Call ReportPrinter.WriteTitle2(StringTable.GetString(584940), 0, HeType)
+            Call ReportPrinter.WriteSectionTitle(StringTable.GetString(584940), 0, HeType)
             Call ReportPrinter.WriteBlankLine(HeType)
             Call ReportPrinter.ApplyTabStops(Rulers(12), HeType)
             Call ReportPrinter.WriteCells(StringTable.GetString(929116), 0, StringTable.GetString(929187), 0, StringTable.GetString(929212), 0, StringTable.GetString(929305), 0, HeType)
@@ -72,7 +72,7 @@ Namespace Reporting
                 Call ReportPrinter.ApplyTabStops(Rulers(1), HeType)
                 Call ReportPrinter.ApplyFormatting(HeType, 1, 1)
                 ' A continuation page uses this heading in place of the section title written by
-                ' WriteTitle2.
+                ' WriteSectionTitle.
                 Call ReportPrinter.WriteCells(StringTable.GetString(858569), 0, HeType)
                 Call ReportPrinter.WriteBlankLine(HeType)
                 Call ReportPrinter.ApplyTabStops(Rulers(12), HeType)

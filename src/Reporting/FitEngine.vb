@@ -86,7 +86,7 @@ Friend NotInheritable Class FitEngine
                         Dim shown() As Integer = Enumerable.Range(first, Math.Min(8, groupCount - first)).ToArray()
                         ProcedureSteps.WriteTitle(Labels(1), "Responses by score group", ProcedureSteps.VariableName(varNos(j)), HeData, Rulers)
                         ReportPrinter.ApplyFormatting(HeData, 1, 1)
-                        ReportPrinter.WriteTitle2("Responses by score group " & ProcedureSteps.VariableName(varNos(j)), 0, HeData)
+                        ReportPrinter.WriteSectionTitle("Responses by score group " & ProcedureSteps.VariableName(varNos(j)), 0, HeData)
                         ProcedureSteps.WriteHeading(New Object() {"Response"}.Concat(shown.Select(Function(g) CObj("Group " & (g + 1)))).ToArray(), HeData)
                         For Each response As Double In cases.Select(Function(c) c(item)).Distinct().OrderBy(Function(v) v)
                             Dim value As Double = response

@@ -29,7 +29,7 @@ Namespace Reporting
                     ReportPrinter.ApplyFormatting(_report, 1, 1)
                     ReportPrinter.WriteTitleBlock(_report)
                     ReportPrinter.ApplyFormatting(_report, 1, 1)
-                    ReportPrinter.WriteTitle2(StrWk, 0, _report)
+                    ReportPrinter.WriteSectionTitle(StrWk, 0, _report)
                     ReportPrinter.WriteBlankLine(_report)
 
                     Dim Ruler As ReportTypes.RulerType

@@ -86,7 +86,7 @@ Partial Friend NotInheritable Class FitReportWriter2
 				ReportPrinter.ApplyFormatting(_report, 1, 1)
 				ReportPrinter.WriteTitleBlock(_report)
 				ReportPrinter.ApplyFormatting(_report, 1, 1)
-				ReportPrinter.WriteTitle2(title, 0, _report)
+				ReportPrinter.WriteSectionTitle(title, 0, _report)
 				ReportPrinter.WriteBlankLine(_report)
 
 				' Ten column weights for the ruler preset; the first is zero.

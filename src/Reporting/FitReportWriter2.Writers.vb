@@ -7,7 +7,7 @@ Partial Friend NotInheritable Class FitReportWriter2
         ReportPrinter.ApplyFormatting(_report, 1, 1)
         _report.FirstSectionTitle = 1
         ReportPrinter.WriteTitleBlock(_report)
-        ReportPrinter.WriteTitle2(title, 0, _report)
+        ReportPrinter.WriteSectionTitle(title, 0, _report)
         ReportPrinter.WriteBlankLine(_report)
         ReportPrinter.ApplyRulerPreset(0, weights, ruler)
         ReportPrinter.ApplyTabStops(ruler, _report)

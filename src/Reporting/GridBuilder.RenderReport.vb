@@ -108,7 +108,7 @@ Partial Friend NotInheritable Class GridBuilder
         Call ReportPrinter.ApplyFormatting(Me.Header, 1, 1)
         ' The note label is chosen by form code, so form codes 1 to 17 use labels 41 to 57.
         Call NoteWriter.AppendText(Me.Panel.RichTextBox_Notes, Me.Labels(_formCode + 40))
-        Call ReportPrinter.WriteTitle2(Me.Labels(_formCode + 40), 0, Me.Header) 'Print Notes
+        Call ReportPrinter.WriteSectionTitle(Me.Labels(_formCode + 40), 0, Me.Header) 'Print Notes
 
         ' Forms up to 14 print two value columns (Value1 and Value2) and need an extra heading
         ' cell; later forms print one.

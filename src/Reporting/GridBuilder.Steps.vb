@@ -61,7 +61,7 @@ Partial Friend NotInheritable Class GridBuilder
         ReportPrinter.WriteTitleBlock(Header)
         ReportPrinter.ApplyTabStops(_rulers(1), Header)
         ReportPrinter.ApplyFormatting(Header, 1, 1)
-        ReportPrinter.WriteTitle2(Labels(If(_outputMode = 1, 7, 18)), 0, Header)
+        ReportPrinter.WriteSectionTitle(Labels(If(_outputMode = 1, 7, 18)), 0, Header)
         ReportPrinter.ApplyTabStops(_rulers(7), Header)
         If _outputMode = 1 Then
             ReportPrinter.Invoke("", 0, "", 0, "R2", 0, "F", 0, "P", 0, "R2(X)", 0, Header)

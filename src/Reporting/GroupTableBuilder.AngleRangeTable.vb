@@ -18,7 +18,7 @@ Partial Friend NotInheritable Class GroupTableBuilder
                 ReportSettings.PageLayout.OutputWidth = 6 + _options.NumGroups + 3 * _options.ShowNotes
                 ReportPrinter.WriteTitleBlock(_sheet)
                 ReportPrinter.ApplyFormatting(_sheet, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(938532) + _options.HeadingVar, 0, _sheet)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(938532) + _options.HeadingVar, 0, _sheet)
                 ReportPrinter.SetRulerTenTabStops(_rulers(2), 11, 0.5, 1.8, 2.5, 3.2, 3.9, 4.6, 5.3, 6, 6.7, 7.4, 7.8, 0, 1, 1, 1, 1, 1, 1, 1, 1, 1, 1)
                 ReportPrinter.ApplyTabStops(_rulers(2), _sheet)
                 ReportPrinter.WriteBlankLine(_sheet)

@@ -18,7 +18,7 @@ Partial Friend NotInheritable Class GroupTableBuilder
                 ReportSettings.PageLayout.OutputWidth = 6 + _options.NumGroups + _options.ShowNotes * 4
                 ReportPrinter.WriteTitleBlock(_sheet)
                 ReportPrinter.ApplyFormatting(_sheet, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(937183) & _options.HeadingVar, 0, _sheet)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(937183) & _options.HeadingVar, 0, _sheet)
                 ReportPrinter.WriteBlankLine(_sheet)
                 ReportPrinter.SetRulerSevenTabStops(_rulers(2), 8L, 0.5, 1.8, 2.7, 3.6, 4.6, 5.4, 6.3, 7.2, 0, 1, 1, 1, 1, 1, 1, 1)
                 ReportPrinter.ApplyTabStops(_rulers(2), _sheet)

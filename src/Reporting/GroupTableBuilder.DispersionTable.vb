@@ -20,7 +20,7 @@ Partial Friend NotInheritable Class GroupTableBuilder
                 ReportSettings.PageLayout.OutputWidth = 6 + _options.NumGroups + _options.ShowNotes * 8
                 ReportPrinter.WriteTitleBlock(_sheet)
                 ReportPrinter.ApplyFormatting(_sheet, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(937660) + _options.HeadingVar, 0, _sheet)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(937660) + _options.HeadingVar, 0, _sheet)
 
                 ReportPrinter.SetRulerSevenTabStops(_rulers(2), 8, 0.5, 1.8, 2.7, 3.5, 4.3, 5.2, 6, 7, 0, 1, 1, 1, 1, 1, 1, 1)
                 ' The tab stops are applied before any heading row, so the headings and data rows

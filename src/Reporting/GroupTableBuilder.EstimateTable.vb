@@ -36,7 +36,7 @@ Namespace Reporting
                     ReportPrinter.ApplyFormatting(_sheet, 1, 1)
 
                     '-  Print the Heading.
-                    ReportPrinter.WriteTitle2(StringTable.GetString(936012) & _options.HeadingVar, 0, _sheet)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(936012) & _options.HeadingVar, 0, _sheet)
 
                     '-  Set some formating variables.
                     ReportPrinter.SetRulerSevenTabStops(_rulers(2), 8, _
@@ -138,7 +138,7 @@ Namespace Reporting
                     ReportPrinter.ApplyFormatting(_sheet, 1, 1)
 
                     '-  Print the Heading.
-                    ReportPrinter.WriteTitle2(StringTable.GetString(1279258) & _options.HeadingVar, 0, _sheet)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(1279258) & _options.HeadingVar, 0, _sheet)
 
                     '-  Set some formating variables.
                     ReportPrinter.SetRulerSevenTabStops(_rulers(2), 8, 0.5, 2.0, 3.1, 4.2 _

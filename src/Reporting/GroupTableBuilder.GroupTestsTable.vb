@@ -20,7 +20,7 @@ Namespace Reporting
                     Call ReportPrinter.WriteTitleBlock(_sheet)
                     Call ReportPrinter.ApplyFormatting(_sheet, 1, 1)
                     '
-                    Call ReportPrinter.WriteTitle2(StringTable.GetString(936280) & _options.HeadingVar, 0, _sheet)
+                    Call ReportPrinter.WriteSectionTitle(StringTable.GetString(936280) & _options.HeadingVar, 0, _sheet)
                     Call ReportPrinter.WriteBlankLine(_sheet)
                     '
                     Call ReportPrinter.SetRulerSevenTabStops(_rulers(2), 8, 0.5, 1.8, 2.7, 3.6, 4.6, 5.4, 6.3, 7.2, 0, 1, 1, 1, 1, 1, 1, 1)

@@ -16,7 +16,7 @@ Namespace Reporting
                     ReportSettings.PageLayout.OutputWidth = 6 + _options.NumGroups + _options.ShowNotes * 8
                     ReportPrinter.WriteTitleBlock(_sheet)
                     ReportPrinter.ApplyFormatting(_sheet, 1, 1)
-                    ReportPrinter.WriteTitle2(StringTable.GetString(1280737) & _options.HeadingVar, 0, _sheet)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(1280737) & _options.HeadingVar, 0, _sheet)
                     ReportPrinter.WriteBlankLine(_sheet)
                     ' The tab stops line up with the eight cells that each heading and data row
                     ' writes.

@@ -17,7 +17,7 @@ Partial Friend NotInheritable Class GroupTableBuilder
                 ReportSettings.PageLayout.OutputWidth = 6 + _options.NumGroups + (_options.ShowNotes * 4)
                 ReportPrinter.WriteTitleBlock(_sheet)
                 ReportPrinter.ApplyFormatting(_sheet, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(1281766) & _options.HeadingVar, 0, _sheet)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(1281766) & _options.HeadingVar, 0, _sheet)
                 ReportPrinter.WriteBlankLine(_sheet)
                 ' Eight stop positions, one per column written by each WriteRow below.
                 ReportPrinter.SetRulerSevenTabStops(_rulers(2), 8, 0.5, 1.8, 2.7, 3.6, 4.6, 5.4, 6.3, 7.2,

@@ -17,7 +17,7 @@ Namespace Reporting
           ReportSettings.PageLayout.OutputWidth = 6 + _options.NumGroups + _options.ShowNotes * 8
           ReportPrinter.WriteTitleBlock(_sheet)
           ReportPrinter.ApplyFormatting(_sheet, 1, 1)
-          ReportPrinter.WriteTitle2(StringTable.GetString(939210) & _options.HeadingVar, 0, _sheet)
+          ReportPrinter.WriteSectionTitle(StringTable.GetString(939210) & _options.HeadingVar, 0, _sheet)
           ReportPrinter.SetRulerSevenTabStops(_rulers(2), 8, 0.5, 1.8, 2.7, 3.5, 4.3, 5.2, 6, 7, 0, 1, 1, 1, 1, 1, 1, 1)
           ReportPrinter.ApplyTabStops(_rulers(2), _sheet)
           ' Three heading rows stack over the column labels. The group heading sits in the first

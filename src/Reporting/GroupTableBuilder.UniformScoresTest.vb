@@ -12,7 +12,7 @@ Namespace Reporting
             Call ReportPrinter.WriteTitleBlock(_sheet)
             Call ReportPrinter.ApplyFormatting(_sheet, 1, 1)
             _sheet.FirstSectionTitle = 1
-            Call ReportPrinter.WriteTitle2(StringTable.GetString(1279767) + _options.HeadingVar, 0, _sheet)
+            Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1279767) + _options.HeadingVar, 0, _sheet)
             ' These stops must be applied before the header and data rows so every row shares the
             ' same column positions.
             Call ReportPrinter.SetRulerSevenTabStops(_rulers(2), 8, 0.5, 2, 4.9, 5.8, 6, 6.4, 7, 7.5, 0, 0, 1, 1, 0, 1, 0, 1)

@@ -189,9 +189,9 @@ Friend NotInheritable Class LayoutBuilder4
 			ReportPrinter.ApplyFormatting(ParagraphFormat, 1, 1)
 			ReportPrinter.ApplyTabStops(StyleSlots(14), ParagraphFormat)
 
-			' Set before each section title so WriteTitle2 receives the flag for that section.
+			' Set before each section title so WriteSectionTitle receives the flag for that section.
 			ParagraphFormat.FirstSectionTitle = 1
-			ReportPrinter.WriteTitle2(StringTable.GetString(411654), 0, ParagraphFormat)
+			ReportPrinter.WriteSectionTitle(StringTable.GetString(411654), 0, ParagraphFormat)
 			ReportPrinter.WriteBlankLine(ParagraphFormat)
 			ReportPrinter.WriteCells(StringTable.GetString(1006097), 0, StringTable.GetString(1006106), 0, ParagraphFormat)
 			ReportPrinter.ApplyTabStops(StyleSlots(15), ParagraphFormat)
@@ -238,7 +238,7 @@ Friend NotInheritable Class LayoutBuilder4
 
 			ParagraphFormat.FirstSectionTitle = 1
 
-			ReportPrinter.WriteTitle2(StringTable.GetString(677525), 0, ParagraphFormat)
+			ReportPrinter.WriteSectionTitle(StringTable.GetString(677525), 0, ParagraphFormat)
 			ReportPrinter.WriteBlankLine(ParagraphFormat)
 
 			ReportPrinter.WriteCells(StringTable.GetString(1006097), 0, StringTable.GetString(1006238), 0, ParagraphFormat)
@@ -281,7 +281,7 @@ Friend NotInheritable Class LayoutBuilder4
 
 			ParagraphFormat.FirstSectionTitle = 1
 
-			ReportPrinter.WriteTitle2(StringTable.GetString(677560), 0, ParagraphFormat)
+			ReportPrinter.WriteSectionTitle(StringTable.GetString(677560), 0, ParagraphFormat)
 			ReportPrinter.WriteBlankLine(ParagraphFormat)
 
 			ReportPrinter.WriteCells(StringTable.GetString(1006097), 0, StringTable.GetString(1006238), 0, ParagraphFormat)
@@ -322,7 +322,7 @@ Friend NotInheritable Class LayoutBuilder4
 
 			ParagraphFormat.FirstSectionTitle = 1
 
-			ReportPrinter.WriteTitle2(StringTable.GetString(677591), 0, ParagraphFormat)
+			ReportPrinter.WriteSectionTitle(StringTable.GetString(677591), 0, ParagraphFormat)
 			ReportPrinter.WriteBlankLine(ParagraphFormat)
 
 			ReportPrinter.WriteCells(StringTable.GetString(1006097), 0, StringTable.GetString(1006238), 0, ParagraphFormat)
@@ -361,7 +361,7 @@ Friend NotInheritable Class LayoutBuilder4
 			ReportPrinter.ApplyFormatting(ParagraphFormat, 1, 1)
 
 			ParagraphFormat.FirstSectionTitle = 1
-			ReportPrinter.WriteTitle2(StringTable.GetString(677628), 0, ParagraphFormat)
+			ReportPrinter.WriteSectionTitle(StringTable.GetString(677628), 0, ParagraphFormat)
 
 			ReportPrinter.ApplyTabStops(StyleSlots(17), ParagraphFormat)
 			ReportPrinter.WriteCells("", 0, StringTable.GetString(1006299) & ConfidenceLevelText & StringTable.GetString(1006318), 0, ParagraphFormat)

@@ -35,7 +35,7 @@ Partial Module LogLinearModelHelpers
         ReportPrinter.WriteTitleBlock(header)
         ReportPrinter.ApplyTabStops(rulers(1), header)
         ReportPrinter.ApplyFormatting(header, 1, 1)
-        ReportPrinter.WriteTitle2(StringTable.GetString(Choose(data.ModelType, 866611, 609880, 866662)), 0, header)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(Choose(data.ModelType, 866611, 609880, 866662)), 0, header)
         ReportPrinter.ApplyTabStops(rulers(9), header)
         Dim cells(7) As Object
         cells(1) = responseName

@@ -165,7 +165,7 @@ Namespace Reporting
                     If ReportSettings.PageLayout.TitleSpacing < 1 Then ReportPrinter.WriteBlankLine(he)
                     ' The string-table suffix is added to the section title only when
                     ' he.FirstSectionTitle is 0. It was set to 1 above, before the first chunk.
-                    ReportPrinter.WriteTitle2(pt.SectionTitle & If(he.FirstSectionTitle = 0, StringTable.GetString(341581), ""), pt.SectionTreeTitleAdd, 0, he)
+                    ReportPrinter.WriteSectionTitle(pt.SectionTitle & If(he.FirstSectionTitle = 0, StringTable.GetString(341581), ""), pt.SectionTreeTitleAdd, 0, he)
                     If pt.SkipBlankLineAfterTitle = 0 Then ReportPrinter.WriteBlankLine(he)
                     ReportPrinter.ApplyFormatting(he, 0, 0)
                     ReportPrinter.ApplyTabStops(pt.LabelRuler, he)
@@ -2578,7 +2578,7 @@ Restart:
                         ReportPrinter.ApplyTabStops(LabelRuler, he)
                         ReportPrinter.ApplyFormatting(he, 1, 1)
                         ReportPrinter.WriteBlankLine(he)
-                        ReportPrinter.WriteTitle2(SectionTitle, SectionTreeTitleAdd, 0, he)
+                        ReportPrinter.WriteSectionTitle(SectionTitle, SectionTreeTitleAdd, 0, he)
                         ReportPrinter.WriteBlankLine(he)
                         ReportPrinter.ApplyFormatting(he, 0, 0)
                         ReportPrinter.ApplyTabStops(LabelRuler, he)

@@ -38,7 +38,7 @@ Partial Friend NotInheritable Class ModelFitter2
                 ReportPrinter.ApplyFormatting(ReportWriter, 1, 1)
 
 
-				ReportPrinter.WriteTitle2(Messages(15), 0, ReportWriter)
+				ReportPrinter.WriteSectionTitle(Messages(15), 0, ReportWriter)
 
                 ReportPrinter.WriteBlankLine(ReportWriter)
                 ReportPrinter.ApplyFormatting(ReportWriter, 0, 0)
@@ -90,7 +90,7 @@ Partial Friend NotInheritable Class ModelFitter2
 
         ReportPrinter.ApplyFormatting(ReportWriter, 1, 1)
 
-        ReportPrinter.WriteTitle2(Messages(13), 0, ReportWriter)
+        ReportPrinter.WriteSectionTitle(Messages(13), 0, ReportWriter)
 
         ReportPrinter.WriteBlankLine(ReportWriter)
 

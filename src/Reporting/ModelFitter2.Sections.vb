@@ -13,7 +13,7 @@ Partial Friend NotInheritable Class ModelFitter2
             Dim TS, DegreesFree, SsRegression, SsResidualRem As Double
             ReportPrinter.ApplyFormatting(ReportWriter, 1, 1)
             ReportWriter.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(857271), 0, ReportWriter)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(857271), 0, ReportWriter)
             ReportPrinter.WriteBlankLine(ReportWriter)
             ReportPrinter.ApplyFormatting(ReportWriter, 0, 0)
             ReportPrinter.AddSectionEntry(144, 4, SectionCount, Sections)
@@ -59,7 +59,7 @@ Partial Friend NotInheritable Class ModelFitter2
             Dim ScratchObject() As Object
             ReportPrinter.ApplyFormatting(ReportWriter, 1, 1)
             ReportWriter.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(865809), 0, ReportWriter)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(865809), 0, ReportWriter)
             ReportPrinter.WriteBlankLine(ReportWriter)
             ReportPrinter.ApplyFormatting(ReportWriter, 0, 0)
             ReportPrinter.AddSectionEntry(144, 4, SectionCount, Sections)

@@ -309,7 +309,7 @@ Namespace Reporting
 					ReportPrinter.ApplyTabStops(Me._rulers(1), Me._header)
 					ReportPrinter.ApplyFormatting(Me._header, 1, 1)
 
-					ReportPrinter.WriteTitle2(Me._labels(7), 0, Me._header)
+					ReportPrinter.WriteSectionTitle(Me._labels(7), 0, Me._header)
 
 					ReportPrinter.WriteBlankLine(Me._header)
 

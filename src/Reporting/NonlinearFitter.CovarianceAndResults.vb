@@ -96,7 +96,7 @@ Namespace Reporting
 
       ReportPrinter.ApplyFormatting(ReportSection, 1, 1)
       ReportPrinter.WriteBlankLine(ReportSection)
-      ReportPrinter.WriteTitle2(ReportPhrases(15), 0, ReportSection)
+      ReportPrinter.WriteSectionTitle(ReportPhrases(15), 0, ReportSection)
       ReportPrinter.WriteBlankLine(ReportSection)
       ReportPrinter.ApplyFormatting(ReportSection, 0, 0)
       ReportPrinter.ApplyTabStops(RulerList(2), ReportSection)
@@ -153,7 +153,7 @@ Namespace Reporting
         ReportPrinter.WriteTitleBlock(ReportSection)
         ReportPrinter.ApplyTabStops(RulerList(1), ReportSection)
         ReportPrinter.ApplyFormatting(ReportSection, 1, 1)
-        ReportPrinter.WriteTitle2(ReportPhrases(13), 0, ReportSection)
+        ReportPrinter.WriteSectionTitle(ReportPhrases(13), 0, ReportSection)
         ReportPrinter.WriteBlankLine(ReportSection)
 
         ' Only the first four parameters get columns. When there are fewer, the unused slots stay

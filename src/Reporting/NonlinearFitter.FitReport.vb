@@ -15,7 +15,7 @@ Partial Friend NotInheritable Class NonlinearFitter
 		ReportPrinter.ApplyTabStops(RulerList(1), ReportSection)
 		ReportPrinter.ApplyFormatting(ReportSection, 1, 1)
 		ReportSection.FirstSectionTitle = 1
-		ReportPrinter.WriteTitle2(ReportPhrases(4), 0, ReportSection)
+		ReportPrinter.WriteSectionTitle(ReportPhrases(4), 0, ReportSection)
 		ReportPrinter.WriteBlankLine(ReportSection)
 		ReportPrinter.ApplyFormatting(ReportSection, 0, 0)
 		ReportPrinter.AddSectionEntry(144, 4, ReportRowCount, SectionList) ' write control structure
@@ -71,7 +71,7 @@ Partial Friend NotInheritable Class NonlinearFitter
 			ReportPrinter.WriteBlankLine(ReportSection)
 			ReportPrinter.ApplyFormatting(ReportSection, 1, 1)
 			ReportSection.FirstSectionTitle = 1
-			ReportPrinter.WriteTitle2(ReportPhrases(36), 0, ReportSection)
+			ReportPrinter.WriteSectionTitle(ReportPhrases(36), 0, ReportSection)
 			ReportPrinter.WriteCells("", 0, "", 0, ReportPhrases(38), 0, ReportPhrases(39), 0, ReportSection)
 			ReportPrinter.WriteCells(ReportPhrases(41), 0, StringTable.GetString(797856), 0, ReportPhrases(40), 0, ReportPhrases(42), 0, ReportSection)
 			ReportPrinter.ApplyFormatting(ReportSection, 0, 0)

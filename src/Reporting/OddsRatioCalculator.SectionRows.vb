@@ -52,7 +52,7 @@ Partial Module OddsRatioCalculator
 				
 				' Cases 1 to 3 share the same ruler and the same three header rows. Only the
 				' title, the limits rows and the bootstrap handling differ.
-				ReportPrinter.WriteTitle2(StringTable.GetString(1197721), 0, report)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(1197721), 0, report)
 				
 				ReportPrinter.WriteBlankLine(report)
 				
@@ -105,7 +105,7 @@ Partial Module OddsRatioCalculator
 				
 			Case 2
 				
-				ReportPrinter.WriteTitle2(StringTable.GetString(1198170), 0, report)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(1198170), 0, report)
 				
 				ReportPrinter.WriteBlankLine(report)
 				
@@ -177,7 +177,7 @@ Partial Module OddsRatioCalculator
 				
 			Case 3
 				
-				ReportPrinter.WriteTitle2(StringTable.GetString(1198433), 0, report)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(1198433), 0, report)
 				
 				ReportPrinter.WriteBlankLine(report)
 				
@@ -229,7 +229,7 @@ Partial Module OddsRatioCalculator
 				
 			Case 4
 				
-				ReportPrinter.WriteTitle2(StringTable.GetString(1198569), 0, report)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(1198569), 0, report)
 				
 				If options.Stats.Proportion2 >= 0 And options.Stats.Proportion1 >= 0 Then
 					' A negative proportion counts as missing, so both must be at least zero
@@ -309,7 +309,7 @@ Partial Module OddsRatioCalculator
 				
 			Case 5
 				
-				ReportPrinter.WriteTitle2(StringTable.GetString(1199217), 0, report)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(1199217), 0, report)
 				
 				If options.Stats.Proportion2 >= 0 And options.Stats.Proportion1 >= 0 Then
 					effect = options.Stats.Proportion1 - options.Stats.Proportion2
@@ -358,7 +358,7 @@ Partial Module OddsRatioCalculator
 				
 			Case 6
 				
-				ReportPrinter.WriteTitle2(StringTable.GetString(1199400), 0, report)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(1199400), 0, report)
 				
 				If options.Stats.Proportion2 >= 0 And options.Stats.Proportion1 >= 0 Then
 					effect = options.Stats.Proportion1 - options.Stats.Proportion2
@@ -407,7 +407,7 @@ Partial Module OddsRatioCalculator
 				
 			Case 7
 				
-				ReportPrinter.WriteTitle2(StringTable.GetString(1199560), 0, report)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(1199560), 0, report)
 				
 				If options.Stats.Proportion2 > 0 And options.Stats.Proportion1 >= 0 Then
 					' Ratio of the proportions: P1 = 0.30 and P2 = 0.20 give 1.5. P2 must be
@@ -447,7 +447,7 @@ Partial Module OddsRatioCalculator
 				
 			Case 8
 				
-				ReportPrinter.WriteTitle2(StringTable.GetString(1199755), 0, report)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(1199755), 0, report)
 				
 				If options.Stats.Proportion2 > 0 And options.Stats.Proportion1 >= 0 Then
 					effect = options.Stats.Proportion1 / options.Stats.Proportion2
@@ -482,7 +482,7 @@ Partial Module OddsRatioCalculator
 				
 			Case 9
 				
-				ReportPrinter.WriteTitle2(StringTable.GetString(1199915), 0, report)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(1199915), 0, report)
 				
 				If options.Stats.Proportion2 > 0 And options.Stats.Proportion1 >= 0 Then
 					effect = options.Stats.Proportion1 / options.Stats.Proportion2
@@ -517,7 +517,7 @@ Partial Module OddsRatioCalculator
 				
 			Case 10
 				
-				ReportPrinter.WriteTitle2(StringTable.GetString(1200075), 0, report)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(1200075), 0, report)
 				
 				If options.Stats.Proportion2 > 0 And options.Stats.Proportion1 >= 0 Then
 					' Odds ratio from the two proportions. With P1 = 0.30 and P2 = 0.20, the odds
@@ -560,7 +560,7 @@ Partial Module OddsRatioCalculator
 				
 			Case 11
 				
-				ReportPrinter.WriteTitle2(StringTable.GetString(1200363), 0, report)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(1200363), 0, report)
 				
 				If options.Stats.Proportion2 > 0 And options.Stats.Proportion1 >= 0 Then
 					effect = options.Stats.Proportion1 / (1 - options.Stats.Proportion1) / (options.Stats.Proportion2 / (1 - options.Stats.Proportion2))
@@ -598,7 +598,7 @@ Partial Module OddsRatioCalculator
 				
 			Case 12
 				
-				ReportPrinter.WriteTitle2(StringTable.GetString(1200565), 0, report)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(1200565), 0, report)
 				
 				If options.Stats.Proportion2 > 0 And options.Stats.Proportion1 >= 0 Then
 					effect = options.Stats.Proportion1 / (1 - options.Stats.Proportion1) / (options.Stats.Proportion2 / (1 - options.Stats.Proportion2))
@@ -637,7 +637,7 @@ Partial Module OddsRatioCalculator
 				' The margin appears twice in the title around one table string, formatted with
 				' DiffFormat. Cases 16 to 18 and 21 to 23 build titles the same way from
 				' RatioMargin or OddsMargin with StatFormat.
-				ReportPrinter.WriteTitle2(StringTable.GetString(1200767) & ValueFormatter.FormatValue(options.DiffMargin, options.DiffFormat) & StringTable.GetString(1200860) & ValueFormatter.FormatValue(options.DiffMargin, options.DiffFormat) & StringTable.GetString(36888), 0, report)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(1200767) & ValueFormatter.FormatValue(options.DiffMargin, options.DiffFormat) & StringTable.GetString(1200860) & ValueFormatter.FormatValue(options.DiffMargin, options.DiffFormat) & StringTable.GetString(36888), 0, report)
 				
 				If options.Stats.Proportion2 >= 0 And options.Stats.Proportion1 >= 0 Then
 					effect = options.Stats.Proportion1 - options.Stats.Proportion2
@@ -680,7 +680,7 @@ Partial Module OddsRatioCalculator
 				
 			Case 14
 				
-				ReportPrinter.WriteTitle2(StringTable.GetString(1201095) & ValueFormatter.FormatValue(options.DiffMargin, options.DiffFormat) & StringTable.GetString(1201212) & ValueFormatter.FormatValue(options.DiffMargin, options.DiffFormat) & StringTable.GetString(36888), 0, report)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(1201095) & ValueFormatter.FormatValue(options.DiffMargin, options.DiffFormat) & StringTable.GetString(1201212) & ValueFormatter.FormatValue(options.DiffMargin, options.DiffFormat) & StringTable.GetString(36888), 0, report)
 				
 				If options.Stats.Proportion2 >= 0 And options.Stats.Proportion1 >= 0 Then
 					effect = options.Stats.Proportion1 - options.Stats.Proportion2
@@ -723,7 +723,7 @@ Partial Module OddsRatioCalculator
 				
 			Case 15
 				
-				ReportPrinter.WriteTitle2(StringTable.GetString(1201257) & ValueFormatter.FormatValue(options.DiffMargin, options.DiffFormat) & StringTable.GetString(1201374) & ValueFormatter.FormatValue(options.DiffMargin, options.DiffFormat) & StringTable.GetString(36888), 0, report)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(1201257) & ValueFormatter.FormatValue(options.DiffMargin, options.DiffFormat) & StringTable.GetString(1201374) & ValueFormatter.FormatValue(options.DiffMargin, options.DiffFormat) & StringTable.GetString(36888), 0, report)
 				
 				If options.Stats.Proportion2 >= 0 And options.Stats.Proportion1 >= 0 Then
 					effect = options.Stats.Proportion1 - options.Stats.Proportion2
@@ -763,7 +763,7 @@ Partial Module OddsRatioCalculator
 				
 			Case 16
 				
-				ReportPrinter.WriteTitle2(StringTable.GetString(1201419) & ValueFormatter.FormatValue(options.RatioMargin, options.StatFormat) & StringTable.GetString(1201502) & ValueFormatter.FormatValue(options.RatioMargin, options.StatFormat) & StringTable.GetString(36888), 0, report)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(1201419) & ValueFormatter.FormatValue(options.RatioMargin, options.StatFormat) & StringTable.GetString(1201502) & ValueFormatter.FormatValue(options.RatioMargin, options.StatFormat) & StringTable.GetString(36888), 0, report)
 				
 				If options.Stats.Proportion2 > 0 And options.Stats.Proportion1 >= 0 Then
 					effect = options.Stats.Proportion1 / options.Stats.Proportion2
@@ -805,7 +805,7 @@ Partial Module OddsRatioCalculator
 				
 			Case 17
 				
-				ReportPrinter.WriteTitle2(StringTable.GetString(1201549) & ValueFormatter.FormatValue(options.RatioMargin, options.StatFormat) & StringTable.GetString(1201656) & ValueFormatter.FormatValue(options.RatioMargin, options.StatFormat) & StringTable.GetString(36888), 0, report)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(1201549) & ValueFormatter.FormatValue(options.RatioMargin, options.StatFormat) & StringTable.GetString(1201656) & ValueFormatter.FormatValue(options.RatioMargin, options.StatFormat) & StringTable.GetString(36888), 0, report)
 				
 				If options.Stats.Proportion2 > 0 And options.Stats.Proportion1 >= 0 Then
 					effect = options.Stats.Proportion1 / options.Stats.Proportion2
@@ -845,7 +845,7 @@ Partial Module OddsRatioCalculator
 				
 			Case 18
 				
-				ReportPrinter.WriteTitle2(StringTable.GetString(1201701) & ValueFormatter.FormatValue(options.RatioMargin, options.StatFormat) & StringTable.GetString(1201808) & ValueFormatter.FormatValue(options.RatioMargin, options.StatFormat) & StringTable.GetString(36888), 0, report)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(1201701) & ValueFormatter.FormatValue(options.RatioMargin, options.StatFormat) & StringTable.GetString(1201808) & ValueFormatter.FormatValue(options.RatioMargin, options.StatFormat) & StringTable.GetString(36888), 0, report)
 				
 				If options.Stats.Proportion2 > 0 And options.Stats.Proportion1 >= 0 Then
 					effect = options.Stats.Proportion1 / options.Stats.Proportion2
@@ -887,7 +887,7 @@ Partial Module OddsRatioCalculator
 				
 				' Two separate bounds go into the title, each formatted with DiffFormat. The
 				' closing string differs from the one used after single-margin titles.
-				ReportPrinter.WriteTitle2(StringTable.GetString(1201853) & ValueFormatter.FormatValue(options.DiffLowerBound, options.DiffFormat) & StringTable.GetString(1201950) & ValueFormatter.FormatValue(options.DiffUpperBound, options.DiffFormat) & StringTable.GetString(1201979), 0, report)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(1201853) & ValueFormatter.FormatValue(options.DiffLowerBound, options.DiffFormat) & StringTable.GetString(1201950) & ValueFormatter.FormatValue(options.DiffUpperBound, options.DiffFormat) & StringTable.GetString(1201979), 0, report)
 				
 				If options.Stats.Proportion2 >= 0 And options.Stats.Proportion1 >= 0 Then
 					effect = options.Stats.Proportion1 - options.Stats.Proportion2
@@ -935,7 +935,7 @@ Partial Module OddsRatioCalculator
 				
 			Case 20
 				
-				ReportPrinter.WriteTitle2(StringTable.GetString(1202232) & ValueFormatter.FormatValue(options.RatioLowerBound, options.RatioFormat) & StringTable.GetString(1202319) & ValueFormatter.FormatValue(options.RatioUpperBound, options.RatioFormat) & StringTable.GetString(1201979), 0, report)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(1202232) & ValueFormatter.FormatValue(options.RatioLowerBound, options.RatioFormat) & StringTable.GetString(1202319) & ValueFormatter.FormatValue(options.RatioUpperBound, options.RatioFormat) & StringTable.GetString(1201979), 0, report)
 				
 				If options.Stats.Proportion2 > 0 And options.Stats.Proportion1 >= 0 Then
 					effect = options.Stats.Proportion1 / options.Stats.Proportion2
@@ -979,7 +979,7 @@ Partial Module OddsRatioCalculator
 				
 			Case 21
 				
-				ReportPrinter.WriteTitle2(StringTable.GetString(1202348) & ValueFormatter.FormatValue(options.OddsMargin, options.StatFormat) & StringTable.GetString(1202478) & ValueFormatter.FormatValue(options.OddsMargin, options.StatFormat) & StringTable.GetString(36888), 0, report)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(1202348) & ValueFormatter.FormatValue(options.OddsMargin, options.StatFormat) & StringTable.GetString(1202478) & ValueFormatter.FormatValue(options.OddsMargin, options.StatFormat) & StringTable.GetString(36888), 0, report)
 				
 				If options.Stats.Proportion2 > 0 And options.Stats.Proportion1 >= 0 Then
 					' The odds ratio is read from Stats as already computed, rather than rebuilt
@@ -1022,7 +1022,7 @@ Partial Module OddsRatioCalculator
 				
 			Case 22
 				
-				ReportPrinter.WriteTitle2(StringTable.GetString(1202535) & ValueFormatter.FormatValue(options.OddsMargin, options.StatFormat) & StringTable.GetString(1202665) & ValueFormatter.FormatValue(options.OddsMargin, options.StatFormat) & StringTable.GetString(36888), 0, report)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(1202535) & ValueFormatter.FormatValue(options.OddsMargin, options.StatFormat) & StringTable.GetString(1202665) & ValueFormatter.FormatValue(options.OddsMargin, options.StatFormat) & StringTable.GetString(36888), 0, report)
 				
 				If options.Stats.Proportion2 > 0 And options.Stats.Proportion1 >= 0 Then
 					effect = options.Stats.OddsRatio
@@ -1060,7 +1060,7 @@ Partial Module OddsRatioCalculator
 				
 			Case 23
 				
-				ReportPrinter.WriteTitle2(StringTable.GetString(1202722) & ValueFormatter.FormatValue(options.OddsMargin, options.StatFormat) & StringTable.GetString(1202827) & ValueFormatter.FormatValue(options.OddsMargin, options.StatFormat) & StringTable.GetString(36888), 0, report)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(1202722) & ValueFormatter.FormatValue(options.OddsMargin, options.StatFormat) & StringTable.GetString(1202827) & ValueFormatter.FormatValue(options.OddsMargin, options.StatFormat) & StringTable.GetString(36888), 0, report)
 				
 				If options.Stats.Proportion2 > 0 And options.Stats.Proportion1 >= 0 Then
 					effect = options.Stats.OddsRatio
@@ -1100,7 +1100,7 @@ Partial Module OddsRatioCalculator
 				
 				' The title of case 24 is built from two bounds like cases 19 and 20, and its
 				' effect line uses its own leading string.
-				ReportPrinter.WriteTitle2(StringTable.GetString(1202886) & ValueFormatter.FormatValue(options.RatioLowerBound, options.RatioFormat) & StringTable.GetString(1202983) & ValueFormatter.FormatValue(options.RatioUpperBound, options.RatioFormat) & StringTable.GetString(1201979), 0, report)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(1202886) & ValueFormatter.FormatValue(options.RatioLowerBound, options.RatioFormat) & StringTable.GetString(1202983) & ValueFormatter.FormatValue(options.RatioUpperBound, options.RatioFormat) & StringTable.GetString(1201979), 0, report)
 				
 				If options.Stats.Proportion2 > 0 And options.Stats.Proportion1 >= 0 Then
 					effect = options.Stats.OddsRatio

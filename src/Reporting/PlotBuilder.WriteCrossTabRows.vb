@@ -30,7 +30,7 @@ Namespace Reporting
                             ReportPrinter.ApplyTabStops(_rulers(1), _plotHeader)
 
                             ReportPrinter.ApplyFormatting(_plotHeader, 1, 1)
-                            ReportPrinter.WriteTitle2(StringTable.GetString(1125532), 0, _plotHeader)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(1125532), 0, _plotHeader)
 
                             ReportPrinter.AddSectionEntry(33, 33, _sectionCount, _sectionLists)
                             ReportPrinter.WriteBlankLine(_plotHeader)

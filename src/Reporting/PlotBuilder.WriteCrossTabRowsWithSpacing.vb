@@ -28,10 +28,10 @@ Partial Friend NotInheritable Class PlotBuilder
                         ReportPrinter.ApplyTabStops(_rulers(1), _plotHeader)
                         ReportPrinter.ApplyFormatting(_plotHeader, 1, 1)
                         If _layoutVariant = 0 Then
-                            ReportPrinter.WriteTitle2(StringTable.GetString(873170) & _analysisInput.Note, 0, _plotHeader)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(873170) & _analysisInput.Note, 0, _plotHeader)
                             ReportPrinter.AddSectionEntry(34, 34, _sectionCount, _sectionLists)
                         Else
-                            ReportPrinter.WriteTitle2(StringTable.GetString(873233) & _analysisInput.Note, 0, _plotHeader)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(873233) & _analysisInput.Note, 0, _plotHeader)
                             ReportPrinter.AddSectionEntry(35, 35, _sectionCount, _sectionLists)
                         End If
                         ReportPrinter.WriteBlankLine(_plotHeader)

@@ -26,7 +26,7 @@ Partial Friend NotInheritable Class PlotBuilder
                     ReportPrinter.WriteTitleBlock(_plotHeader)
                     ReportPrinter.ApplyTabStops(_rulers(1), _plotHeader)
                     ReportPrinter.ApplyFormatting(_plotHeader, 1, 1)
-                    ReportPrinter.WriteTitle2(StringTable.GetString(873092) & _analysisInput.Note, 0, _plotHeader)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(873092) & _analysisInput.Note, 0, _plotHeader)
                     ReportPrinter.AddSectionEntry(32, 32, _sectionCount, _sectionLists)
                     ReportPrinter.WriteBlankLine(_plotHeader)
                     '---------------------------------------------------------------------------------------

@@ -30,7 +30,7 @@ Partial Friend NotInheritable Class PlotBuilder
                     ReportPrinter.ApplyFormatting(_plotHeader, 1, 1)
                     _xHeading = StringTable.GetString(204463)
                     _yHeading = StringTable.GetString(808044)
-                    ReportPrinter.WriteTitle2(StringTable.GetString(873639) & _analysisInput.Note, 0, _plotHeader)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(873639) & _analysisInput.Note, 0, _plotHeader)
                     ReportPrinter.WriteBlankLine(_plotHeader)
                     ReportPrinter.AddSectionEntry(36, 36, _sectionCount, _sectionLists)
                     ' Ruler 2 holds the seven tab stops used by the six table columns.

@@ -25,7 +25,7 @@ Namespace Reporting
                         ReportPrinter.WriteTitleBlock(_pageHeader)
                         ReportPrinter.ApplyTabStops(_rulers(1), _pageHeader)
                         ReportPrinter.ApplyFormatting(_pageHeader, 1, 1)
-                        ReportPrinter.WriteTitle2(StringTable.GetString(873092) & _dataSet.Note, 0, _pageHeader)
+                        ReportPrinter.WriteSectionTitle(StringTable.GetString(873092) & _dataSet.Note, 0, _pageHeader)
                         ReportPrinter.AddSectionEntry(32, 32, _rulerIndex, _sectionLists)
                         ReportPrinter.WriteBlankLine(_pageHeader)
                         ReportPrinter.SetRulerSixTabStops(_rulers(2), 7L, 0.5, 1.4, 3.5, 4.3, 5.1, 5.9, 6.8, 0, 0, 1, 1, 1, 1, 1)

@@ -32,7 +32,7 @@ Partial Friend NotInheritable Class PlotReportBuilder
                         Call ReportPrinter.ApplyTabStops(_rulers(1), _pageHeader)
                         Call ReportPrinter.ApplyFormatting(_pageHeader, 1, 1)
 
-                        Call ReportPrinter.WriteTitle2(StringTable.GetString(1125532), 0, _pageHeader)
+                        Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1125532), 0, _pageHeader)
 
                         Call ReportPrinter.AddSectionEntry(33, 33, _rulerIndex, _sectionLists)
                         Call ReportPrinter.WriteBlankLine(_pageHeader)

@@ -26,10 +26,10 @@ Namespace Reporting
                             ReportPrinter.ApplyTabStops(_rulers(1), _pageHeader)
                             ReportPrinter.ApplyFormatting(_pageHeader, 1, 1)
                             If _useAltLayout = 0 Then
-                                ReportPrinter.WriteTitle2(StringTable.GetString(873170), 0, _pageHeader)
+                                ReportPrinter.WriteSectionTitle(StringTable.GetString(873170), 0, _pageHeader)
                                 ReportPrinter.AddSectionEntry(34, 34, _rulerIndex, _sectionLists)
                             Else
-                                ReportPrinter.WriteTitle2(StringTable.GetString(873233), 0, _pageHeader)
+                                ReportPrinter.WriteSectionTitle(StringTable.GetString(873233), 0, _pageHeader)
                                 ReportPrinter.AddSectionEntry(35, 35, _rulerIndex, _sectionLists)
                             End If
                             ReportPrinter.WriteBlankLine(_pageHeader)

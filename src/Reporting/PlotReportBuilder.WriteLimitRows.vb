@@ -26,17 +26,17 @@ Partial Friend NotInheritable Class PlotReportBuilder
                         Case 1
                             _outcomeLabel = StringTable.GetString(1113344)
                             _timeLabel = StringTable.GetString(824648)
-                            ReportPrinter.WriteTitle2((StringTable.GetString(873290) + _dataSet.Note), 0, _pageHeader)
+                            ReportPrinter.WriteSectionTitle((StringTable.GetString(873290) + _dataSet.Note), 0, _pageHeader)
                             Call ReportPrinter.AddSectionEntry(36, 36, _rulerIndex, _sectionLists)
                         Case 2
                             _outcomeLabel = StringTable.GetString(884549)
                             _timeLabel = StringTable.GetString(824648)
-                            ReportPrinter.WriteTitle2((StringTable.GetString(873341) + _dataSet.Note), 0, _pageHeader)
+                            ReportPrinter.WriteSectionTitle((StringTable.GetString(873341) + _dataSet.Note), 0, _pageHeader)
                             Call ReportPrinter.AddSectionEntry(37, 37, _rulerIndex, _sectionLists)
                         Case Else
                             _outcomeLabel = StringTable.GetString(884549)
                             _timeLabel = StringTable.GetString(808044)
-                            ReportPrinter.WriteTitle2((StringTable.GetString(873392) + _dataSet.Note), 0, _pageHeader)
+                            ReportPrinter.WriteSectionTitle((StringTable.GetString(873392) + _dataSet.Note), 0, _pageHeader)
                             Call ReportPrinter.AddSectionEntry(38, 38, _rulerIndex, _sectionLists)
                     End Select
                     Call ReportPrinter.SetRulerSixTabStops(_rulers(2), 7, 0.5, 1.75, 2.75, 3.75, 4.75, 5.75, 6.75, 0, 1, 1, 1, 1, 1, 1)

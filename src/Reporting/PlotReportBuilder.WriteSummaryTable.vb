@@ -15,7 +15,7 @@ Partial Friend NotInheritable Class PlotReportBuilder
         ReportPrinter.ApplyTabStops(_rulers(1), _pageHeader)
         ReportPrinter.ApplyFormatting(_pageHeader, 1, 1)
         _pageHeader.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2((StringTable.GetString(857271)), 0, _pageHeader)
+        ReportPrinter.WriteSectionTitle((StringTable.GetString(857271)), 0, _pageHeader)
         ReportPrinter.AddSectionEntry(31, 31, _rulerIndex, _sectionLists)
         ReportPrinter.WriteBlankLine(_pageHeader)
         ' Ruler 2 must get its stops before it is applied, so every row below lines up with them.

@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class PlotReportWriter
                     ReportPrinter.WriteTitleBlock(_headerFormat)
                     ReportPrinter.ApplyTabStops(_rulerSpecs(1), _headerFormat)
                     ReportPrinter.ApplyFormatting(_headerFormat, 1, 1)
-                    ReportPrinter.WriteTitle2(StringTable.GetString(873092) & SessionConfig.Note, 0, _headerFormat) 'Coloca el título
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(873092) & SessionConfig.Note, 0, _headerFormat) 'Coloca el título
                     ReportPrinter.AddSectionEntry(32, 32, _layoutFlag, _sectionLists)
                     ReportPrinter.WriteBlankLine(_headerFormat)
                     ReportPrinter.SetRulerSixTabStops(_rulerSpecs(2), 7, 0.5, 1.4, 3.5, 4.3, 5.1, 5.9, 6.8, 0, 0, 1, 1, 1, 1, 1)

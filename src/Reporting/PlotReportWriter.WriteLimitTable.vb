@@ -36,17 +36,17 @@ Partial Friend NotInheritable Class PlotReportWriter
                         Case 1
                             _firstRowLabel = StringTable.GetString(1113344)
                             _secondRowLabel = StringTable.GetString(824648)
-                            ReportPrinter.WriteTitle2(StringTable.GetString(873290) & SessionConfig.Note, 0, _headerFormat)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(873290) & SessionConfig.Note, 0, _headerFormat)
                             ReportPrinter.AddSectionEntry(36, 36, _layoutFlag, _sectionLists)
                         Case 2
                             _firstRowLabel = StringTable.GetString(884549)
                             _secondRowLabel = StringTable.GetString(824648)
-                            ReportPrinter.WriteTitle2(StringTable.GetString(873341) & SessionConfig.Note, 0, _headerFormat)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(873341) & SessionConfig.Note, 0, _headerFormat)
                             ReportPrinter.AddSectionEntry(37, 37, _layoutFlag, _sectionLists)
                         Case Else
                             _firstRowLabel = StringTable.GetString(884549)
                             _secondRowLabel = StringTable.GetString(808044)
-                            ReportPrinter.WriteTitle2(StringTable.GetString(873392) & SessionConfig.Note, 0, _headerFormat)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(873392) & SessionConfig.Note, 0, _headerFormat)
                             ReportPrinter.AddSectionEntry(38, 38, _layoutFlag, _sectionLists)
                     End Select
                     ' There are seven tab stops, one per column, matching _rowValues(1) through

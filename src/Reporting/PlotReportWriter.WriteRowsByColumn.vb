@@ -28,7 +28,7 @@ Partial Friend NotInheritable Class PlotReportWriter
                         ReportPrinter.WriteTitleBlock(_headerFormat)
                         ReportPrinter.ApplyTabStops(_rulerSpecs(1), _headerFormat)
                         ReportPrinter.ApplyFormatting(_headerFormat, 1, 1)
-                        ReportPrinter.WriteTitle2(StringTable.GetString(1125532), 0, _headerFormat)
+                        ReportPrinter.WriteSectionTitle(StringTable.GetString(1125532), 0, _headerFormat)
                         ReportPrinter.AddSectionEntry(33, 33, _layoutFlag, _sectionLists)
                         ReportPrinter.WriteBlankLine(_headerFormat)
                         ReportPrinter.SetRulerSixTabStops(_rulerSpecs(2), 7, 0.5, 1.75, 3.75, 4.35, 5.2, 5.75, 6.75, 0, 0, 1, 1, 1, 1, 1)

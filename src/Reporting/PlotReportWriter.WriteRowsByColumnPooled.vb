@@ -29,10 +29,10 @@ Partial Friend NotInheritable Class PlotReportWriter
                         ' The same switch picks the title, the section entry (34 or 35), the
                         ' Controls or Negatives data and the closing note.
                         If _isPooledMode = 0 Then
-                            ReportPrinter.WriteTitle2(StringTable.GetString(873170), 0, _headerFormat)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(873170), 0, _headerFormat)
                             ReportPrinter.AddSectionEntry(34, 34, _layoutFlag, _sectionLists)
                         Else
-                            ReportPrinter.WriteTitle2(StringTable.GetString(873233), 0, _headerFormat)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(873233), 0, _headerFormat)
                             ReportPrinter.AddSectionEntry(35, 35, _layoutFlag, _sectionLists)
                         End If
                         ReportPrinter.WriteBlankLine(_headerFormat)

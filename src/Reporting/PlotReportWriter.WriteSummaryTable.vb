@@ -10,7 +10,7 @@ Namespace Reporting
             ReportPrinter.ApplyFormatting(_headerFormat, 1, 1)
 
             _headerFormat.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(857271), 0, _headerFormat)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(857271), 0, _headerFormat)
 
             ReportPrinter.AddSectionEntry(31, 31, _layoutFlag, _sectionLists)
             ReportPrinter.WriteBlankLine(_headerFormat)

@@ -56,7 +56,7 @@ Friend NotInheritable Class PlotTableReport
         ReportSettings.PageLayout.OutputWidth = rows.Count + 4
         ProcedureSteps.WriteTitle(title, subtitle, "", _document, _rulers)
         ReportPrinter.ApplyFormatting(_document, 1, 1)
-        ReportPrinter.WriteTitle2(Trim(title & " " & subtitle), 0, _document)
+        ReportPrinter.WriteSectionTitle(Trim(title & " " & subtitle), 0, _document)
         WriteLine(heads.Cast(Of Object).ToArray())
         ReportPrinter.ApplyFormatting(_document, 0, 0)
         For Each row As Object() In rows

@@ -70,9 +70,9 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
             ReportPrinter.ApplyTabStops(RulerList(1), EffectSetting)
             ReportPrinter.ApplyFormatting(EffectSetting, 1, 1)
             ' FirstSectionTitle is set back to 1 after every WriteTitleBlock. Each section's
-            ' WriteTitle2 therefore sees 1, whatever the section before it left.
+            ' WriteSectionTitle therefore sees 1, whatever the section before it left.
             EffectSetting.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(617009) + Mes, line2a, 0, EffectSetting)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(617009) + Mes, line2a, 0, EffectSetting)
 
             ReportPrinter.WriteBlankLine(EffectSetting)
             ReportPrinter.ApplyTabStops(RulerList(3), EffectSetting)
@@ -105,7 +105,7 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
             ReportPrinter.ApplyTabStops(RulerList(1), EffectSetting)
             ReportPrinter.ApplyFormatting(EffectSetting, 1, 1)
             EffectSetting.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(1192359) + Mes, line2a, 0, EffectSetting)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(1192359) + Mes, line2a, 0, EffectSetting)
 
             ReportPrinter.ApplyTabStops(RulerList(4), EffectSetting)
 
@@ -134,7 +134,7 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
             ReportPrinter.ApplyTabStops(RulerList(1), EffectSetting)
             ReportPrinter.ApplyFormatting(EffectSetting, 1, 1)
             EffectSetting.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(1192445) + Mes, line2a, 0, EffectSetting)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(1192445) + Mes, line2a, 0, EffectSetting)
 
             ReportPrinter.ApplyTabStops(RulerList(4), EffectSetting)
 
@@ -164,7 +164,7 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
             ReportPrinter.ApplyTabStops(RulerList(1), EffectSetting)
             ReportPrinter.ApplyFormatting(EffectSetting, 1, 1)
             EffectSetting.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(1192512) + Mes, line2a, 0, EffectSetting)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(1192512) + Mes, line2a, 0, EffectSetting)
 
             ReportPrinter.ApplyTabStops(RulerList(4), EffectSetting)
 
@@ -194,7 +194,7 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
             ReportPrinter.ApplyFormatting(EffectSetting, 1, 1)
             EffectSetting.FirstSectionTitle = 1
 
-            ReportPrinter.WriteTitle2(StringTable.GetString(1192633) + Mes, line2a, 0, EffectSetting)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(1192633) + Mes, line2a, 0, EffectSetting)
 
             ReportPrinter.ApplyTabStops(RulerList(4), EffectSetting)
 
@@ -240,7 +240,7 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
                     ReportPrinter.ApplyTabStops(RulerList(1), EffectSetting)
                     ReportPrinter.ApplyFormatting(EffectSetting, 1, 1)
                     EffectSetting.FirstSectionTitle = 1
-                    ReportPrinter.WriteTitle2(StringTable.GetString(726544) + title2 + Messt, line2a, 0, EffectSetting)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(726544) + title2 + Messt, line2a, 0, EffectSetting)
 
 
                     ReportPrinter.ApplyFormatting(EffectSetting, 0, 0)
@@ -309,7 +309,7 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
                     ReportPrinter.ApplyTabStops(RulerList(1), EffectSetting)
                     ReportPrinter.ApplyFormatting(EffectSetting, 1, 1)
                     EffectSetting.FirstSectionTitle = 1
-                    ReportPrinter.WriteTitle2(StringTable.GetString(617236) + title2 + Messt, line2a, 0, EffectSetting)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(617236) + title2 + Messt, line2a, 0, EffectSetting)
                     ReportPrinter.ApplyFormatting(EffectSetting, 0, 0)
                     ReportPrinter.ApplyTabStops(RulerList(6), EffectSetting)
                     PrintRecord(1, d)
@@ -370,7 +370,7 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
                     ReportPrinter.ApplyTabStops(RulerList(1), EffectSetting)
                     ReportPrinter.ApplyFormatting(EffectSetting, 1, 1)
                     EffectSetting.FirstSectionTitle = 1
-                    ReportPrinter.WriteTitle2(StringTable.GetString(617263) + title2 + Messt, line2a, 0, EffectSetting)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(617263) + title2 + Messt, line2a, 0, EffectSetting)
                     ReportPrinter.ApplyFormatting(EffectSetting, 0, 0)
                     ReportPrinter.ApplyTabStops(RulerList(6), EffectSetting)
                     PrintRecord(1, d)
@@ -427,7 +427,7 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
                     ReportPrinter.ApplyTabStops(RulerList(1), EffectSetting)
                     ReportPrinter.ApplyFormatting(EffectSetting, 1, 1)
                     EffectSetting.FirstSectionTitle = 1
-                    ReportPrinter.WriteTitle2(StringTable.GetString(617322) + title2 + Messt, line2a, 0, EffectSetting)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(617322) + title2 + Messt, line2a, 0, EffectSetting)
                     ReportPrinter.ApplyFormatting(EffectSetting, 0, 0)
                     ReportPrinter.ApplyTabStops(RulerList(6), EffectSetting)
                     PrintRecord(1, d)
@@ -494,7 +494,7 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
                     ReportPrinter.ApplyFormatting(EffectSetting, 1, 1)
                     EffectSetting.FirstSectionTitle = 1
                     ' For d 57, title2 is empty, so the title is just the table string and Messt.
-                    ReportPrinter.WriteTitle2(StringTable.GetString(726544) + title2 + Messt, line2a, 0, EffectSetting)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(726544) + title2 + Messt, line2a, 0, EffectSetting)
                     ReportPrinter.ApplyFormatting(EffectSetting, 0, 0)
                     ReportPrinter.ApplyTabStops(RulerList(5), EffectSetting)
                     PrintRecord(1, d)
@@ -557,7 +557,7 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
                     ReportPrinter.ApplyTabStops(RulerList(1), EffectSetting)
                     ReportPrinter.ApplyFormatting(EffectSetting, 1, 1)
                     EffectSetting.FirstSectionTitle = 1
-                    ReportPrinter.WriteTitle2(StringTable.GetString(617236) + title2 + Messt, line2a, 0, EffectSetting)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(617236) + title2 + Messt, line2a, 0, EffectSetting)
                     ReportPrinter.ApplyFormatting(EffectSetting, 0, 0)
                     ReportPrinter.ApplyTabStops(RulerList(6), EffectSetting)
                     ' This table and the two after it pass 2 to PrintRecord and switch to
@@ -619,7 +619,7 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
                     ReportPrinter.ApplyTabStops(RulerList(1), EffectSetting)
                     ReportPrinter.ApplyFormatting(EffectSetting, 1, 1)
                     EffectSetting.FirstSectionTitle = 1
-                    ReportPrinter.WriteTitle2(StringTable.GetString(617263) + title2 + Messt, line2a, 0, EffectSetting)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(617263) + title2 + Messt, line2a, 0, EffectSetting)
                     ReportPrinter.ApplyFormatting(EffectSetting, 0, 0)
                     ReportPrinter.ApplyTabStops(RulerList(6), EffectSetting)
                     PrintRecord(2, d)
@@ -672,7 +672,7 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
                     ReportPrinter.ApplyTabStops(RulerList(1), EffectSetting)
                     ReportPrinter.ApplyFormatting(EffectSetting, 1, 1)
                     EffectSetting.FirstSectionTitle = 1
-                    ReportPrinter.WriteTitle2(StringTable.GetString(617322) + title2 + Messt, line2a, 0, EffectSetting)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(617322) + title2 + Messt, line2a, 0, EffectSetting)
                     ReportPrinter.ApplyFormatting(EffectSetting, 0, 0)
                     ReportPrinter.ApplyTabStops(RulerList(6), EffectSetting)
                     PrintRecord(2, d)

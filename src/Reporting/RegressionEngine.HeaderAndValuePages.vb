@@ -27,7 +27,7 @@ Partial Friend NotInheritable Class RegressionEngine
 
             ReportPrinter.ApplyFormatting(Report, 1, 1)
 
-            ReportPrinter.WriteTitle2(Messages(13), 0, Report)
+            ReportPrinter.WriteSectionTitle(Messages(13), 0, Report)
 
             ReportPrinter.WriteBlankLine(Report)
 
@@ -110,7 +110,7 @@ Partial Friend NotInheritable Class RegressionEngine
 
         Report.FirstSectionTitle = 1
 
-        ReportPrinter.WriteTitle2(Messages(4), 0, Report)
+        ReportPrinter.WriteSectionTitle(Messages(4), 0, Report)
 
         ReportPrinter.WriteBlankLine(Report)
 
@@ -203,7 +203,7 @@ Partial Friend NotInheritable Class RegressionEngine
 
         Report.FirstSectionTitle = 1
 
-        ReportPrinter.WriteTitle2(StringTable.GetString(924913), 0, Report)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(924913), 0, Report)
 
         ReportPrinter.ApplyFormatting(Report, 0, 0)
 
@@ -231,7 +231,7 @@ Partial Friend NotInheritable Class RegressionEngine
 
         Report.FirstSectionTitle = 1
 
-        ReportPrinter.WriteTitle2(StringTable.GetString(924942), 0, Report)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(924942), 0, Report)
 
         ReportPrinter.ApplyFormatting(Report, 0, 0)
 
@@ -251,7 +251,7 @@ Partial Friend NotInheritable Class RegressionEngine
 
             Report.FirstSectionTitle = 1
 
-            ReportPrinter.WriteTitle2(Messages(36), 0, Report)
+            ReportPrinter.WriteSectionTitle(Messages(36), 0, Report)
 
             ReportPrinter.WriteCells("", 0, "", 0, Messages(38), 0, Messages(39), 0, Report)
 

@@ -234,7 +234,7 @@ Partial Friend NotInheritable Class RegressionEngine
                 ReportPrinter.WriteTitleBlock(Report)
                 ReportPrinter.ApplyTabStops(Rulers(1), Report)
                 ReportPrinter.ApplyFormatting(Report, 1, 1)
-                ReportPrinter.WriteTitle2(Messages(15), 0, Report)
+                ReportPrinter.WriteSectionTitle(Messages(15), 0, Report)
                 ReportPrinter.WriteBlankLine(Report)
                 ReportPrinter.ApplyFormatting(Report, 0, 0)
 

@@ -171,7 +171,7 @@ Partial Module RegressionMethods
     ''' </summary>
     Sub WriteDetailRows(ByRef Report_Title As String, ByRef FS As String, ByRef xs As String, ByRef PS As String, ByRef BD As PoissonModels.BootDetailType, ByRef NReps As Integer, ByRef ER() As Double, ByRef NEP As Integer, ByRef HT As ReportTypes.HeType)
         ReportPrinter.ApplyFormatting(HT, 1, 1)
-        ReportPrinter.WriteTitle2(Report_Title, 0, HT)
+        ReportPrinter.WriteSectionTitle(Report_Title, 0, HT)
         ReportPrinter.ApplyFormatting(HT, 0, 0)
         Dim I As Integer
         Dim nc As Integer
@@ -224,7 +224,7 @@ Partial Module RegressionMethods
     End Sub
     ''' <summary>
     ''' Writes the same rows as WriteDetailRows; only the title differs, written with WriteCells
-    ''' instead of WriteTitle2.
+    ''' instead of WriteSectionTitle.
     ''' </summary>
     Sub WriteDetailRowsCompact(ByRef Report_Title As String, ByRef FS As String, ByRef PS As String, ByRef BD As PoissonModels.BootDetailType, ByRef NReps As Integer, ByRef ER() As Double, ByRef NEP As Integer, ByRef HT As ReportTypes.HeType)
         ReportPrinter.ApplyFormatting(HT, 1, 1)

@@ -60,7 +60,7 @@ Partial Friend NotInheritable Class RegressionReport2
 
       Call ReportPrinter.ApplyFormatting(_printTarget, 1, 1)
       _printTarget.FirstSectionTitle = 1
-      Call ReportPrinter.WriteTitle2(StringTable.GetString(1167012), 0, _printTarget)
+      Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1167012), 0, _printTarget)
 
       _analysis.DW.MaxN = ReportSettings.MaxDataValues
 
@@ -113,7 +113,7 @@ Partial Friend NotInheritable Class RegressionReport2
 
       Call ReportPrinter.ApplyFormatting(_printTarget, 1, 1)
       _printTarget.FirstSectionTitle = 1
-      Call ReportPrinter.WriteTitle2(StringTable.GetString(1167137), 0, _printTarget)
+      Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1167137), 0, _printTarget)
 
       Call ModelInitializer.SingleResults(1, _analysis)
 

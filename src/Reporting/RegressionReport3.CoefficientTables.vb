@@ -36,7 +36,7 @@ Partial NotInheritable Class RegressionReport3
          _sectionLabel = _messages(27)
       End If
       _textFormat.FirstSectionTitle = 1
-      Call ReportPrinter.WriteTitle2(_messages(2) & StringTable.GetString(1336990), 0, _textFormat)
+      Call ReportPrinter.WriteSectionTitle(_messages(2) & StringTable.GetString(1336990), 0, _textFormat)
       Call ReportPrinter.ApplyTabStops(_rulers(3), _textFormat)
       _textFormat.Underline = 0
       Call ReportPrinter.WriteCells(_messages(12), 0, "", 0, _sectionLabel, 0, StringTable.GetString(340341), 0, _textFormat)
@@ -156,7 +156,7 @@ Partial NotInheritable Class RegressionReport3
          _sectionLabel = _messages(27)
       End If
       _textFormat.FirstSectionTitle = 1
-      Call ReportPrinter.WriteTitle2(_messages(2), 0, _textFormat)
+      Call ReportPrinter.WriteSectionTitle(_messages(2), 0, _textFormat)
       Call ReportPrinter.ApplyTabStops(_rulers(3), _textFormat)
       _textFormat.Underline = 0
       Call ReportPrinter.WriteCells(_messages(12), 0, "", 0, _sectionLabel, 0, _messages(14), 0, _textFormat)

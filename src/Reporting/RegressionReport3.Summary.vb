@@ -12,7 +12,7 @@ Partial NotInheritable Class RegressionReport3
         Call ReportPrinter.ApplyTabStops(_rulers(1), _textFormat)
         Call ReportPrinter.ApplyFormatting(_textFormat, 1, 1)
         _textFormat.FirstSectionTitle = 1
-        Call ReportPrinter.WriteTitle2(_messages(6), 0, _textFormat)
+        Call ReportPrinter.WriteSectionTitle(_messages(6), 0, _textFormat)
         Call ReportPrinter.ApplyFormatting(_textFormat, 0, 0)
         Call ReportPrinter.WriteCells(_messages(8), 0, _textBuffer, 0, _textFormat)
         Call ReportPrinter.WriteCells(_messages(9), 0, JoinHeaders(_varCount + 1, _varCount + _termCount), 0, _textFormat)

@@ -14,7 +14,7 @@ Partial Friend NotInheritable Class RegressionReport4
         ReportPrinter.ApplyTabStops(_rulers(1), _document)
         ReportPrinter.ApplyFormatting(_document, 1, 1)
         _document.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(StringTable.GetString(847101), 0, _document)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(847101), 0, _document)
 
         ReportPrinter.WriteBlankLine(_document)
 

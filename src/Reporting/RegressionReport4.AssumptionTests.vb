@@ -13,7 +13,7 @@ Partial Friend NotInheritable Class RegressionReport4
         ReportPrinter.WriteTitleBlock(_document)
         ReportPrinter.ApplyFormatting(_document, 1, 1)
         _document.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(StringTable.GetString(800339), 0, _document)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(800339), 0, _document)
         ReportPrinter.WriteBlankLine(_document)
         ReportPrinter.AddSectionEntry(10, 10, _sectionCount, _sectionLists)
         ' Ruler 2 sets the tab stops for the four-cell rows that follow.

@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class RegressionReport4
 			Call ReportPrinter.ApplyTabStops(_rulers(1), _document)
 
 			Call ReportPrinter.ApplyFormatting(_document, 1, 1)
-			Call ReportPrinter.WriteTitle2(StringTable.GetString(955228), 0, _document)
+			Call ReportPrinter.WriteSectionTitle(StringTable.GetString(955228), 0, _document)
 			Call ReportPrinter.WriteBlankLine(_document)
 			Call ReportPrinter.ApplyTabStops(_rulers(12), _document)
 			Call ReportPrinter.WriteCells("", 0, StringTable.GetString(387269), 0, _

@@ -41,7 +41,7 @@ Partial Friend NotInheritable Class RegressionReport4
 
             Call ReportPrinter.ApplyFormatting(_document, 1, 1)
 
-            Call ReportPrinter.WriteTitle2(StringTable.GetString(857310), 0, _document)
+            Call ReportPrinter.WriteSectionTitle(StringTable.GetString(857310), 0, _document)
             Call ReportPrinter.ApplyTabStops(_rulers(12), _document)
 
             Call ReportPrinter.WriteBlankLine(_document)

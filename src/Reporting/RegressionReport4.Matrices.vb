@@ -15,7 +15,7 @@ Namespace Reporting
             ReportPrinter.ApplyTabStops(_rulers(1), _document)
             ReportPrinter.ApplyFormatting(_document, 1, 1)
             _document.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(642623), 0, _document)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(642623), 0, _document)
             ReportPrinter.WriteBlankLine(_document)
             ReportPrinter.AddSectionEntry(55, 55, _sectionCount, _sectionLists)
             ReportPrinter.ApplyTabStops(_rulers(14), _document)
@@ -59,7 +59,7 @@ Namespace Reporting
             ReportPrinter.WriteBlankLine(_document)
             ReportPrinter.ApplyFormatting(_document, 1, 1)
             _document.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(953525), 0, _document)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(953525), 0, _document)
             ReportPrinter.WriteBlankLine(_document)
             ' Ruler 14 is applied again after the second title, so the variance-covariance table
             ' uses the same columns as the matrix table.

@@ -24,7 +24,7 @@ Namespace Reporting
             ReportPrinter.ApplyFormatting(_document, 1, 1)
 
             _document.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(857377), 0, _document)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(857377), 0, _document)
 
             ReportPrinter.WriteBlankLine(_document)
 

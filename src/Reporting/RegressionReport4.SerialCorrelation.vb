@@ -11,7 +11,7 @@ Namespace Reporting
             Call ReportPrinter.WriteTitleBlock(_document)
             Call ReportPrinter.ApplyFormatting(_document, 1, 1)
             _document.FirstSectionTitle = 1
-            Call ReportPrinter.WriteTitle2(StringTable.GetString(864206), 0, _document)
+            Call ReportPrinter.WriteSectionTitle(StringTable.GetString(864206), 0, _document)
             Call ReportPrinter.WriteBlankLine(_document)
 
             Call ReportPrinter.ApplyFormatting(_document, 0, 0)
@@ -52,7 +52,7 @@ Namespace Reporting
 
             Call ReportPrinter.ApplyFormatting(_document, 1, 1)
             _document.FirstSectionTitle = 1
-            Call ReportPrinter.WriteTitle2(StringTable.GetString(953790), 0, _document)
+            Call ReportPrinter.WriteSectionTitle(StringTable.GetString(953790), 0, _document)
             Call ReportPrinter.WriteBlankLine(_document)
 
             _regression.DW.MaxN = ReportSettings.MaxDurbinWatsonN

@@ -17,7 +17,7 @@ Namespace Reporting
             ReportPrinter.ApplyTabStops(_rulers(1), _document)
             ReportPrinter.ApplyFormatting(_document, 1, 1)
             _document.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(857271), 0, _document)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(857271), 0, _document)
             ReportPrinter.AddSectionEntry(7, 7, _sectionCount, _sectionLists)
             ReportPrinter.WriteBlankLine(_document)
 
@@ -96,7 +96,7 @@ Namespace Reporting
             ReportPrinter.ApplyTabStops(_rulers(1), _document)
             ReportPrinter.ApplyFormatting(_document, 1, 1)
             _document.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(817323), 0, _document)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(817323), 0, _document)
             ReportPrinter.WriteBlankLine(_document)
             ReportPrinter.AddSectionEntry(6, 6, _sectionCount, _sectionLists)
             ReportPrinter.ApplyTabStops(_rulers(12), _document)

@@ -20,7 +20,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
                 ReportPrinter.WriteTitleBlock(ReportHeader)
                 ReportPrinter.ApplyTabStops(RulerList(1), ReportHeader)
                 ReportPrinter.ApplyFormatting(ReportHeader, 1, 1)
-                ReportPrinter.WriteTitle2(Messages(13) & ReportTitle, 0, ReportHeader)
+                ReportPrinter.WriteSectionTitle(Messages(13) & ReportTitle, 0, ReportHeader)
                 ReportPrinter.ApplyTabStops(RulerList(7), ReportHeader)
                 ReportPrinter.ApplyFormatting(ReportHeader, 1, 0)
                 ReportPrinter.WriteRow("", 0, Messages(35), 0, Messages(35), 0, Messages(36), _
@@ -90,7 +90,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
                 ProgressReporter.DoEvents()
                 ReportPrinter.ApplyTabStops(RulerList(1), ReportHeader)
                 ReportPrinter.ApplyFormatting(ReportHeader, 1, 1)
-                ReportPrinter.WriteTitle2(Messages(3) & ReportTitle, 0, ReportHeader)
+                ReportPrinter.WriteSectionTitle(Messages(3) & ReportTitle, 0, ReportHeader)
 
                 ReportPrinter.ApplyTabStops(RulerList(7), ReportHeader)
                 ReportPrinter.ApplyFormatting(ReportHeader, 1, 0)

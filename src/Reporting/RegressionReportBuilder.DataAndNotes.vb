@@ -209,7 +209,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
                 ReportPrinter.WriteTitleBlock(ReportHeader)
                 ReportPrinter.ApplyTabStops(RulerList(9), ReportHeader)
                 ReportPrinter.ApplyFormatting(ReportHeader, 1, 1)
-                ReportPrinter.WriteTitle2(Messages(50) & ReportTitle, 0, ReportHeader)
+                ReportPrinter.WriteSectionTitle(Messages(50) & ReportTitle, 0, ReportHeader)
                 ReportPrinter.WriteCells(Messages(101), 0, Messages(97), 0, Messages(98), 0, Messages(105), 0, ReportHeader)
                 ReportPrinter.ApplyFormatting(ReportHeader, 0, 0)
             End If

@@ -8,7 +8,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
 		ReportPrinter.ApplyTabStops(RulerList(1), ReportHeader)
 		ReportPrinter.ApplyFormatting(ReportHeader, 1, 1)
 		ReportHeader.FirstSectionTitle = 1
-		ReportPrinter.WriteTitle2(Messages(2) + ReportTitle, 0, ReportHeader)
+		ReportPrinter.WriteSectionTitle(Messages(2) + ReportTitle, 0, ReportHeader)
 		ReportPrinter.AddSectionEntry(152, 2, TableNumber, SectionList)
 		ReportPrinter.ApplyTabStops(RulerList(4), ReportHeader)
 		ReportPrinter.ApplyFormatting(ReportHeader, 1, 0)
@@ -65,7 +65,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
 		ReportPrinter.ApplyTabStops(RulerList(1), ReportHeader)
 		ReportPrinter.ApplyFormatting(ReportHeader, 1, 1)
 		ReportHeader.FirstSectionTitle = 1
-		ReportPrinter.WriteTitle2(Messages(6), 0, ReportHeader)
+		ReportPrinter.WriteSectionTitle(Messages(6), 0, ReportHeader)
 		ReportPrinter.AddSectionEntry(144, 6, TableNumber, SectionList)
 		ReportPrinter.ApplyTabStops(RulerList(8), ReportHeader)
 		ReportPrinter.ApplyFormatting(ReportHeader, 1, 0)

@@ -29,7 +29,7 @@ Namespace Reporting
                     ReportPrinter.ApplyTabStops(_rulers(1), Document)
 
                     ReportPrinter.ApplyFormatting(Document, 1, 1)
-                    ReportPrinter.WriteTitle2(StringTable.GetString(584027), 0, Document)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(584027), 0, Document)
                     ReportPrinter.WriteBlankLine(Document)
 
                     Dim FAC As Integer() = {0, 1, 1, 1, 1, 1, 1, 1, 1}
@@ -143,7 +143,7 @@ Namespace Reporting
             ReportPrinter.ApplyTabStops(_rulers(1), Document)
             ReportPrinter.ApplyFormatting(Document, 1, 1)
             Document.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(601858), 0, Document)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(601858), 0, Document)
             ReportPrinter.WriteBlankLine(Document)
 
             ReportPrinter.ApplyTabStops(_rulers(4), Document)

@@ -59,7 +59,7 @@ Partial Friend NotInheritable Class RegressionReportWriter
 
                 Call ReportPrinter.ApplyFormatting(Document, 1, 1)
 
-                Call ReportPrinter.WriteTitle2(StringTable.GetString(867053), 0, Document)
+                Call ReportPrinter.WriteSectionTitle(StringTable.GetString(867053), 0, Document)
 
                 Call ReportPrinter.ApplyFormatting(Document, 1, 1)
                 Call ReportPrinter.Invoke(StringTable.GetString(553478), 0, StringTable.GetString(119935), 0, StringTable.GetString(912675), 0, _
@@ -178,7 +178,7 @@ Partial Friend NotInheritable Class RegressionReportWriter
 
                 Call ReportPrinter.ApplyFormatting(Document, 1, 1)
 
-                Call ReportPrinter.WriteTitle2(StringTable.GetString(867185), 0, Document)
+                Call ReportPrinter.WriteSectionTitle(StringTable.GetString(867185), 0, Document)
                 Call ReportPrinter.WriteBlankLine(Document)
                 Call ReportPrinter.ApplyTabStops(_rulers(10), Document)
                 Call ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(808561), 0, StringTable.GetString(808561), 0, _

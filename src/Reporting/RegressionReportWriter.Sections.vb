@@ -21,7 +21,7 @@ Partial Friend NotInheritable Class RegressionReportWriter
         ReportPrinter.WriteTitleBlock(Document)
         ReportPrinter.ApplyTabStops(ruler, Document)
         ReportPrinter.ApplyFormatting(Document, 1, 1)
-        ReportPrinter.WriteTitle2(title, 0, Document)
+        ReportPrinter.WriteSectionTitle(title, 0, Document)
         ReportPrinter.WriteBlankLine(Document)
         ReportPrinter.ApplyFormatting(Document, 0, 0)
     End Sub

@@ -20,7 +20,7 @@ Partial Friend NotInheritable Class RegressionReportWriter
 				ProgressReporter.DoEvents()
 				ReportPrinter.ApplyTabStops(_rulers(1), Document)
 				ReportPrinter.ApplyFormatting(Document, 1, 1)
-				Call ReportPrinter.WriteTitle2(StringTable.GetString(867281), 0, Document)
+				Call ReportPrinter.WriteSectionTitle(StringTable.GetString(867281), 0, Document)
 				ReportPrinter.WriteBlankLine(Document)
 				ReportPrinter.ApplyTabStops(_rulers(8), Document)
 				ReportPrinter.Invoke(StringTable.GetString(840588), 0, StringTable.GetString(843027), 0, StringTable.GetString(1073079), 0, "", 0, "", 0, Document)
@@ -88,7 +88,7 @@ Partial Friend NotInheritable Class RegressionReportWriter
 		ReportPrinter.ApplyTabStops(_rulers(1), Document)
 		ReportPrinter.ApplyFormatting(Document, 1, 1)
 
-		Call ReportPrinter.WriteTitle2(StringTable.GetString(1171787), 0, Document)
+		Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1171787), 0, Document)
 		ReportPrinter.WriteBlankLine(Document)
 
 		ReportPrinter.ApplyFormatting(Document, 0, 0)

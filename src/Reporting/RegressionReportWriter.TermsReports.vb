@@ -35,7 +35,7 @@ Partial Friend NotInheritable Class RegressionReportWriter
                 ProgressReporter.DoEvents()
                 ReportPrinter.ApplyTabStops(_rulers(1), Document)
                 ReportPrinter.ApplyFormatting(Document, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(1072424), 0, Document)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(1072424), 0, Document)
                 ReportPrinter.WriteBlankLine(Document)
                 'Here we prepare ruler:
                 SCol = New Integer() {0, 1, 1, 1, 1, 1, 1, 1, 1}
@@ -138,7 +138,7 @@ Partial Friend NotInheritable Class RegressionReportWriter
                 ReportPrinter.WriteTitleBlock(Document)
                 ReportPrinter.ApplyTabStops(_rulers(13), Document)
                 ReportPrinter.ApplyFormatting(Document, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(654051), 0, Document)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(654051), 0, Document)
                 ReportPrinter.ApplyFormatting(Document, 1, 1)
                 ReportPrinter.Invoke(StringTable.GetString(553478), 0, StringTable.GetString(119935), 0, StringTable.GetString(913449), 0, StringTable.GetString(950825), 0, StringTable.GetString(894855), 0, Document)
                 ReportPrinter.Invoke(StringTable.GetString(553478), 0, StringTable.GetString(119935), 0, StringTable.GetString(913449), 0, StringTable.GetString(959395), 0, StringTable.GetString(894855), 0, Document)

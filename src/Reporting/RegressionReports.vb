@@ -9,9 +9,9 @@ Module RegressionReports
         ' With more than one group, the grouping variable name and the group label are appended to
         ' the title.
         If gf.NGrps <= 1 Then
-            ReportPrinter.WriteTitle2(Title, 0, Ht)
+            ReportPrinter.WriteSectionTitle(Title, 0, Ht)
         Else
-            ReportPrinter.WriteTitle2(Title & StringTable.GetString(920663) & gf.GVarName & StringTable.GetString(567839) & gp.GroupLabel, 0, Ht)
+            ReportPrinter.WriteSectionTitle(Title & StringTable.GetString(920663) & gf.GVarName & StringTable.GetString(567839) & gp.GroupLabel, 0, Ht)
         End If
         ' Title is ByRef, so a variable passed in is cleared and prints only once. The string
         ' expressions passed in this module are copies and are unaffected.
@@ -618,7 +618,7 @@ Module RegressionReports
                             Call ReportPrinter.ApplyTabStops(R(1), Ht)
                             Call ReportPrinter.ApplyFormatting(Ht, 1, 1)
                             If k = 1 Then
-                                Call ReportPrinter.WriteTitle2(StringTable.GetString(927887), 0, Ht)
+                                Call ReportPrinter.WriteSectionTitle(StringTable.GetString(927887), 0, Ht)
                                 Call ReportPrinter.WriteBlankLine(Ht)
                             End If
                             Call ReportPrinter.SetRulerSixTabStops(R(2), 7, 0.5, 1.8, 2.3, 3.0, 4.25, 5.5, 6.75, 0, 1, 1, 1, 1, 1, 1)
@@ -735,7 +735,7 @@ Module RegressionReports
                         Call ReportPrinter.WriteTitleBlock(Ht)
                         Call ReportPrinter.ApplyTabStops(R(1), Ht)
                         Call ReportPrinter.ApplyFormatting(Ht, 1, 1)
-                        Call ReportPrinter.WriteTitle2(StringTable.GetString(928065), 0, Ht)
+                        Call ReportPrinter.WriteSectionTitle(StringTable.GetString(928065), 0, Ht)
                         Call ReportPrinter.WriteBlankLine(Ht)
                         Call ReportPrinter.SetRulerSixTabStops(R(2), 7, 0.5, 2.0, 2.4, 3.0, 3.6, 4.9, 6.2, 0, 1, 1, 1, 1, 1, 1)
                         Call ReportPrinter.ApplyTabStops(R(2), Ht)
@@ -823,7 +823,7 @@ Module RegressionReports
                 Call ReportPrinter.WriteBlankLine(Ht)
                 Call ReportPrinter.ApplyFormatting(Ht, 1, 1)
                 Ht.FirstSectionTitle = 1
-                Call ReportPrinter.WriteTitle2(StringTable.GetString(928134), 0, Ht)
+                Call ReportPrinter.WriteSectionTitle(StringTable.GetString(928134), 0, Ht)
                 Call ReportPrinter.WriteBlankLine(Ht)
                 Call ReportPrinter.SetRulerSixTabStops(R(2), 7, 0.5, 2.0, 3.3, 4.1, 5.0, 6.3, 7.0, 0, 1, 1, 1, 1, 1, 1)
                 Call ReportPrinter.ApplyTabStops(R(2), Ht)
@@ -858,7 +858,7 @@ Module RegressionReports
                             Call ReportPrinter.WriteTitleBlock(Ht)
                             Call ReportPrinter.ApplyTabStops(R(1), Ht)
                             Call ReportPrinter.ApplyFormatting(Ht, 1, 1)
-                            Call ReportPrinter.WriteTitle2(StringTable.GetString(928222), 0, Ht)
+                            Call ReportPrinter.WriteSectionTitle(StringTable.GetString(928222), 0, Ht)
                             Call ReportPrinter.SetRulerSixTabStops(R(2), 7, 0.5, 2.3, 3.3, 4.5, 5.0, 6.3, 7.0, 0, 1, 1, 1, 1, 1, 1)
                             Call ReportPrinter.ApplyTabStops(R(2), Ht)
                             Call ReportPrinter.WriteCells("", 0, "", 0, "", 0, StringTable.GetString(43153), 0, Ht)
@@ -959,7 +959,7 @@ Module RegressionReports
                                 Call ReportPrinter.WriteTitleBlock(Ht)
                                 Call ReportPrinter.ApplyTabStops(R(1), Ht)
                                 Call ReportPrinter.ApplyFormatting(Ht, 1, 1)
-                                Call ReportPrinter.WriteTitle2(StringTable.GetString(928988), 0, Ht)
+                                Call ReportPrinter.WriteSectionTitle(StringTable.GetString(928988), 0, Ht)
                                 Call ReportPrinter.WriteBlankLine(Ht)
                                 Call ReportPrinter.SetRulerSixTabStops(R(2), 7, 0.5, 2.1, 3.3, 4.4, 5.0, 6.3, 7.0, 0, 1, 1, 1, 1, 1, 1)
                                 Call ReportPrinter.ApplyTabStops(R(2), Ht)
@@ -1012,7 +1012,7 @@ Module RegressionReports
                 Else
                     s = StringTable.GetString(929069) & gf.GVarName & StringTable.GetString(567839) & GP(e).GroupLabel
                 End If
-                Call ReportPrinter.WriteTitle2(s, 0, Ht)
+                Call ReportPrinter.WriteSectionTitle(s, 0, Ht)
                 Call ReportPrinter.WriteBlankLine(Ht)
                 Call ReportPrinter.SetRulerSixTabStops(R(2), 7, 0.5, 3.1, 3.2, 5.35, 6.7, 6.75, 7.0, 0, 1, 0, 1, 1, 1, 1)
                 Call ReportPrinter.ApplyTabStops(R(2), Ht)

@@ -130,7 +130,7 @@ Partial Friend NotInheritable Class ReportBuilder11
                 Call ReportPrinter.WriteTitleBlock(_header)
                 Call ReportPrinter.ApplyTabStops(_rulers(1), _header)
                 Call ReportPrinter.ApplyFormatting(_header, 1, 1)
-                Call ReportPrinter.WriteTitle2(StringTable.GetString(865318), 0, _header)
+                Call ReportPrinter.WriteSectionTitle(StringTable.GetString(865318), 0, _header)
                 Call ReportPrinter.ApplyTabStops(Ruler, _header)
                 Call ReportPrinter.Invoke("", 0, StringTable.GetString(463147), 0, StringTable.GetString(650404), 0, "", 0, StringTable.GetString(863924), 0, _header)
                 Call ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(851827), 0, StringTable.GetString(1165916), 0, "", 0, StringTable.GetString(1027440), 0, _header)

@@ -40,7 +40,7 @@ Friend NotInheritable Partial Class ReportBuilder11
                 ReportPrinter.ApplyFormatting(_header, 1, 1)
 
                 groupTitle = StringTable.GetString(1165530)
-                ReportPrinter.WriteTitle2(groupTitle, 0, _header)
+                ReportPrinter.WriteSectionTitle(groupTitle, 0, _header)
                 ReportPrinter.ApplyTabStops(TR, _header)
                 ReportPrinter.ApplyFormatting(_header, 1, 0)
                 ReportPrinter.WriteBlankLine(_header)
@@ -131,7 +131,7 @@ Friend NotInheritable Partial Class ReportBuilder11
                 ReportPrinter.ApplyTabStops(_rulers(1), _header)
                 ReportPrinter.ApplyFormatting(_header, 1, 1)
 
-                ReportPrinter.WriteTitle2(StringTable.GetString(865430), 0, _header)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(865430), 0, _header)
                 ReportPrinter.ApplyTabStops(rw, _header)
 
                 ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, "", 0, StringTable.GetString(1113277), 0, _header)

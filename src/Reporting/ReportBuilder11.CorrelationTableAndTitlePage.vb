@@ -113,7 +113,7 @@ Namespace Reporting
             ReportPrinter.WriteTitleBlock(_header)
             ReportPrinter.ApplyTabStops(_rulers(1), _header)
             ReportPrinter.ApplyFormatting(_header, 1, 1)
-            ReportPrinter.WriteTitle2(title, 0, _header)
+            ReportPrinter.WriteSectionTitle(title, 0, _header)
             ReportPrinter.WriteBlankLine(_header)
             ReportPrinter.ApplyTabStops(ruler, _header)
             ReportPrinter.WriteCells(StringTable.GetString(929116), 0, StringTable.GetString(929187), 0, StringTable.GetString(929212), 0, StringTable.GetString(929305), 0, _header)

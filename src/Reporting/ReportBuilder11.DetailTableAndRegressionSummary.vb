@@ -20,7 +20,7 @@ Partial Friend NotInheritable Class ReportBuilder11
 				ReportPrinter.ApplyTabStops(_rulers(1), _header)
 
 				ReportPrinter.ApplyFormatting(_header, 1, 1)
-				ReportPrinter.WriteTitle2(StringTable.GetString(867185), 0, _header)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(867185), 0, _header)
 				ReportPrinter.SetRulerSixTabStops(_rulers(13), 7, 0.5, 1.5, 2.1, 2.6, 3.5, 3.6, 6, 0, 1, 1, 1, 1, 0, 0)
 				ReportPrinter.ApplyTabStops(_rulers(13), _header)
 				ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(808561), 0, StringTable.GetString(808561), 0, "", 0, StringTable.GetString(799489), 0, StringTable.GetString(799489), 0, _header)
@@ -119,7 +119,7 @@ Partial Friend NotInheritable Class ReportBuilder11
 
 		ReportPrinter.ApplyFormatting(_header, 1, 1)
 
-		ReportPrinter.WriteTitle2(S, 0, _header)
+		ReportPrinter.WriteSectionTitle(S, 0, _header)
 		ReportPrinter.WriteBlankLine(_header)
 
 		ReportPrinter.ApplyFormatting(_header, 0, 0)

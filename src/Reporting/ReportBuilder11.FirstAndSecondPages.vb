@@ -33,7 +33,7 @@ Partial Friend NotInheritable Class ReportBuilder11
 
     ReportPrinter.ApplyTabStops(_rulers(1), _header)
     ReportPrinter.ApplyFormatting(_header, 1, 1)
-    ReportPrinter.WriteTitle2(StringTable.GetString(655586), 0, _header)
+    ReportPrinter.WriteSectionTitle(StringTable.GetString(655586), 0, _header)
 
     ReportPrinter.ApplyTabStops(Ruler, _header)
     ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(799926), 0, StringTable.GetString(204463), 0, "", 0, StringTable.GetString(799954), 0, StringTable.GetString(797452), 0, _header)
@@ -123,7 +123,7 @@ Partial Friend NotInheritable Class ReportBuilder11
 
     ReportPrinter.ApplyTabStops(_rulers(1), _header)
     ReportPrinter.ApplyFormatting(_header, 1, 1)
-    ReportPrinter.WriteTitle2(StringTable.GetString(1164158), 0, _header)
+    ReportPrinter.WriteSectionTitle(StringTable.GetString(1164158), 0, _header)
 
     ReportPrinter.ApplyTabStops(Ruler, _header)
     ReportPrinter.WriteCells("", 0, StringTable.GetString(953401), 0, StringTable.GetString(953401), 0, _header)

@@ -47,7 +47,7 @@ Partial Friend NotInheritable Class ReportBuilder11
         ReportPrinter.WriteTitleBlock(_header)
         ReportPrinter.ApplyTabStops(_rulers(1), _header)
         ReportPrinter.ApplyFormatting(_header, 1, 1)
-        ReportPrinter.WriteTitle2(StringTable.GetString(201097), 0, _header)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(201097), 0, _header)
         ReportPrinter.ApplyTabStops(ruler, _header)
 
         ReportPrinter.WriteCells("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, _header)

@@ -32,7 +32,7 @@ Partial Friend NotInheritable Class ReportBuilder11
                 ReportPrinter.WriteTitleBlock(_header)
                 ReportPrinter.ApplyTabStops(_rulers(1), _header)
                 ReportPrinter.ApplyFormatting(_header, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(865479), 0, _header)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(865479), 0, _header)
                 ReportPrinter.WriteBlankLine(_header)
                 ReportPrinter.ApplyTabStops(Ruler1, _header)
                 ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(863256), 0, StringTable.GetString(863256), 0, StringTable.GetString(863256), 0, StringTable.GetString(853160), 0, StringTable.GetString(853160), 0, StringTable.GetString(853160), 0, _header)

@@ -50,7 +50,7 @@ Namespace Reporting
                     ReportPrinter.WriteTitleBlock(_header)
                     ReportPrinter.ApplyTabStops(_rulers(1), _header)
                     ReportPrinter.ApplyFormatting(_header, 1, 1)
-                    ReportPrinter.WriteTitle2(StringTable.GetString(1163431), 0, _header)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(1163431), 0, _header)
                     ' The column ruler must be applied after the title's tab stops and before the
                     ' heading rows, or the headings lose their alignment.
                     ReportPrinter.ApplyTabStops(ruler, _header)
@@ -135,7 +135,7 @@ Namespace Reporting
                     ReportPrinter.WriteTitleBlock(_header)
                     ReportPrinter.ApplyTabStops(_rulers(1), _header)
                     ReportPrinter.ApplyFormatting(_header, 1, 1)
-                    ReportPrinter.WriteTitle2(StringTable.GetString(865367), 0, _header)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(865367), 0, _header)
                     ReportPrinter.WriteBlankLine(_header)
                     ReportPrinter.ApplyTabStops(ruler, _header)
                     ReportPrinter.Invoke("", 0, StringTable.GetString(821234), 0, StringTable.GetString(821283), 0, StringTable.GetString(329283), 0, "", 0, "", 0, _header)

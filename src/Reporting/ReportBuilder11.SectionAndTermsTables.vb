@@ -129,7 +129,7 @@ Partial Friend NotInheritable Class ReportBuilder11
 				ProgressReporter.DoEvents()
 				ReportPrinter.ApplyTabStops(_rulers(1), _header)
 				ReportPrinter.ApplyFormatting(_header, 1, 1)
-				ReportPrinter.WriteTitle2(StringTable.GetString(867281), 0, _header)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(867281), 0, _header)
 				ReportPrinter.ApplyTabStops(ruler, _header)
 				ReportPrinter.WriteCells(StringTable.GetString(808514), 0, StringTable.GetString(808514), 0, StringTable.GetString(647241), 0, StringTable.GetString(647241), 0, _header)
 				ReportPrinter.WriteCells(StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, StringTable.GetString(340963), 0, StringTable.GetString(247822), 0, _header)

@@ -29,7 +29,7 @@ Namespace Reporting
             ReportPrinter.WriteTitleBlock(_header)
 
             ReportPrinter.ApplyFormatting(_header, 1, 1)
-            ReportPrinter.WriteTitle2(StringTable.GetString(1164581), 0, _header)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(1164581), 0, _header)
             ReportPrinter.ApplyTabStops(firstRuler, _header)
 
             '       Print headings.
@@ -66,7 +66,7 @@ Namespace Reporting
 
             ReportPrinter.ApplyFormatting(_header, 1, 1)
             _header.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(953790), 0, _header)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(953790), 0, _header)
             ReportPrinter.WriteBlankLine(_header)
 
             ' The Durbin-Watson limit is copied into the result before the test. When N exceeds

@@ -22,7 +22,7 @@ Partial Friend NotInheritable Class ReportBuilder12
             Case 3
                 FactorLabel = StringTable.GetString(866574)
         End Select
-		ReportPrinter.WriteTitle2(FactorLabel, 0, _report)
+		ReportPrinter.WriteSectionTitle(FactorLabel, 0, _report)
         ReportPrinter.WriteBlankLine(_report)
         
         ' The header rows below are laid out against these tab stops, so they must be applied

@@ -22,34 +22,34 @@ Namespace Reporting
             ' no header rows below.
             Select Case _dataSet.ModelType
                 Case 1
-                    Call ReportPrinter.WriteTitle2(StringTable.GetString(866611), 0, _report)
+                    Call ReportPrinter.WriteSectionTitle(StringTable.GetString(866611), 0, _report)
                 Case 2
-                    Call ReportPrinter.WriteTitle2(StringTable.GetString(609880), 0, _report)
+                    Call ReportPrinter.WriteSectionTitle(StringTable.GetString(609880), 0, _report)
                 Case 3
-                    Call ReportPrinter.WriteTitle2(StringTable.GetString(866662), 0, _report)
+                    Call ReportPrinter.WriteSectionTitle(StringTable.GetString(866662), 0, _report)
                 Case 4
-                    Call ReportPrinter.WriteTitle2(StringTable.GetString(866753), 0, _report)
+                    Call ReportPrinter.WriteSectionTitle(StringTable.GetString(866753), 0, _report)
                 Case 5
-                    Call ReportPrinter.WriteTitle2(StringTable.GetString(866818), 0, _report)
+                    Call ReportPrinter.WriteSectionTitle(StringTable.GetString(866818), 0, _report)
                 Case 6
-                    Call ReportPrinter.WriteTitle2(StringTable.GetString(866889), 0, _report)
+                    Call ReportPrinter.WriteSectionTitle(StringTable.GetString(866889), 0, _report)
                 Case 7
-                    Call ReportPrinter.WriteTitle2(StringTable.GetString(1109014), 0, _report)
+                    Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1109014), 0, _report)
                 Case 8
                     ' For models 8–10 the title names the response variable and the category of
                     ' Categories(0) selected by _sortOrder.
-                    Call ReportPrinter.WriteTitle2(StringTable.GetString(1109047) & _dataSet.ReportData.VLab(_dataSet.ResponseIndex) & StringTable.GetString(567839) & _dataSet.ReportData.Cat(0).C(_sortOrder), 0, _report)
+                    Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1109047) & _dataSet.ReportData.VLab(_dataSet.ResponseIndex) & StringTable.GetString(567839) & _dataSet.ReportData.Cat(0).C(_sortOrder), 0, _report)
                 Case 9
-                    Call ReportPrinter.WriteTitle2(StringTable.GetString(1109086) & _dataSet.ReportData.VLab(_dataSet.ResponseIndex) & StringTable.GetString(567839) & _dataSet.ReportData.Cat(0).C(_sortOrder), 0, _report)
+                    Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1109086) & _dataSet.ReportData.VLab(_dataSet.ResponseIndex) & StringTable.GetString(567839) & _dataSet.ReportData.Cat(0).C(_sortOrder), 0, _report)
                 Case 10
-                    Call ReportPrinter.WriteTitle2(StringTable.GetString(1109153) & _dataSet.ReportData.VLab(_dataSet.ResponseIndex) & StringTable.GetString(567839) & _dataSet.ReportData.Cat(0).C(_sortOrder), 0, _report)
+                    Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1109153) & _dataSet.ReportData.VLab(_dataSet.ResponseIndex) & StringTable.GetString(567839) & _dataSet.ReportData.Cat(0).C(_sortOrder), 0, _report)
 
                 Case 14
-                    Call ReportPrinter.WriteTitle2(StringTable.GetString(1109218), 0, _report)
+                    Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1109218), 0, _report)
                 Case 15
-                    Call ReportPrinter.WriteTitle2(StringTable.GetString(1109263), 0, _report)
+                    Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1109263), 0, _report)
                 Case 16
-                    Call ReportPrinter.WriteTitle2(StringTable.GetString(1109340), 0, _report)
+                    Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1109340), 0, _report)
             End Select
 
             ' Each layout pairs a ruler with a fixed cell count. _rulers(5) goes with six cells,

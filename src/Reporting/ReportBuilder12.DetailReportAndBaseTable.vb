@@ -28,7 +28,7 @@ Namespace Reporting
                     Call ProgressReporter.DoEvents()
                     Call ReportPrinter.ApplyTabStops(_rulers(1), _report)
                     Call ReportPrinter.ApplyFormatting(_report, 1, 1)
-                    Call ReportPrinter.WriteTitle2(StringTable.GetString(867185), 0, _report)
+                    Call ReportPrinter.WriteSectionTitle(StringTable.GetString(867185), 0, _report)
                     Call ReportPrinter.ApplyTabStops(_rulers(13), _report)
                     Call ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(808561), 0, StringTable.GetString(808561), 0, StringTable.GetString(843027), 0, StringTable.GetString(799489), 0, StringTable.GetString(799489), 0, _report)
                     Call ReportPrinter.WriteRow(StringTable.GetString(803426), 0, StringTable.GetString(830424), 0, StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, StringTable.GetString(843034), 0, StringTable.GetString(830499), 0, StringTable.GetString(830514), 0, _report)
@@ -84,7 +84,7 @@ Namespace Reporting
             Call ReportPrinter.WriteTitleBlock(_report)
             Call ReportPrinter.ApplyTabStops(_rulers(7), _report)
             Call ReportPrinter.ApplyFormatting(_report, 1, 1)
-            Call ReportPrinter.WriteTitle2(StringTable.GetString(654051), 0, _report)
+            Call ReportPrinter.WriteSectionTitle(StringTable.GetString(654051), 0, _report)
             Call ReportPrinter.ApplyFormatting(_report, 1, 1)
             Call ReportPrinter.Invoke("", 0, _
                              "", 0, _

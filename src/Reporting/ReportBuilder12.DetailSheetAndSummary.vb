@@ -13,7 +13,7 @@ Namespace Reporting
             ReportPrinter.ApplyTabStops(_rulers(1), _report)
             ReportPrinter.ApplyFormatting(_report, 1, 1)
             _report.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(1114051), 0, _report)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(1114051), 0, _report)
             ReportPrinter.AddSectionEntry(43, 43, _sectionCount, _sectionList)
             ReportPrinter.ApplyTabStops(_rulers(4), _report)
 
@@ -48,7 +48,7 @@ Namespace Reporting
             ReportPrinter.ApplyTabStops(_rulers(1), _report)
             ReportPrinter.ApplyFormatting(_report, 1, 1)
             _report.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(634084), 0, _report)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(634084), 0, _report)
             ReportPrinter.WriteBlankLine(_report)
             ReportPrinter.AddSectionEntry(5, 5, _sectionCount, _sectionList)
             ReportPrinter.ApplyTabStops(_rulers(4), _report)

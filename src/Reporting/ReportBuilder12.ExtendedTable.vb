@@ -9,7 +9,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 		ReportPrinter.WriteTitleBlock(_report)
 		ReportPrinter.ApplyTabStops(_rulers(17), _report)
 		ReportPrinter.ApplyFormatting(_report, 1, 1)
-		ReportPrinter.WriteTitle2(StringTable.GetString(867673), 0, _report)
+		ReportPrinter.WriteSectionTitle(StringTable.GetString(867673), 0, _report)
 		ReportPrinter.ApplyFormatting(_report, 1, 1)
 		ReportPrinter.Invoke("", 0, "Term", 0, "DF", 0, StringTable.GetString(1113277), 0, StringTable.GetString(959441), 0, StringTable.GetString(959441), 0, _report)
 		ReportPrinter.Invoke(StringTable.GetString(950907), 0, "", 0, StringTable.GetString(843027), 0, StringTable.GetString(1087155), 0, StringTable.GetString(953401), 0, StringTable.GetString(953401), 0, _report)

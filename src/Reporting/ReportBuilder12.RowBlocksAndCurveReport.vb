@@ -87,7 +87,7 @@ Partial Friend NotInheritable Class ReportBuilder12
         ReportPrinter.ApplyTabStops(_rulers(1), _report)
         ReportPrinter.ApplyFormatting(_report, 1, 1)
         ReportPrinter.ApplyTabStops(_rulers(16), _report)
-        ReportPrinter.WriteTitle2(StringTable.GetString(1109546) & _dataSet.ReportData.Cat(0).C(_rowIndex), 0, _report)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(1109546) & _dataSet.ReportData.Cat(0).C(_rowIndex), 0, _report)
         ReportPrinter.WriteBlankLine(_report)
 
         ReportPrinter.WriteRow(StringTable.GetString(799954), 0, StringTable.GetString(1109589), 0, StringTable.GetString(1109602), 0, StringTable.GetString(1109615), 0, StringTable.GetString(1109628), 0, StringTable.GetString(1109641), 0, StringTable.GetString(1109664), 0, StringTable.GetString(1109641), 0, StringTable.GetString(220365), 0, "", 0, _report)

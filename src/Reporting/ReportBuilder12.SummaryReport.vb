@@ -10,7 +10,7 @@ Namespace Reporting
             ReportPrinter.ApplyTabStops(_rulers(1), _report)
             ReportPrinter.ApplyFormatting(_report, 1, 1)
             _report.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(663031), 0, _report)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(663031), 0, _report)
             ReportPrinter.WriteBlankLine(_report)
 
             ReportPrinter.AddSectionEntry(6, 6, _sectionCount, _sectionList)
@@ -59,7 +59,7 @@ Namespace Reporting
             ReportPrinter.WriteTitleBlock(_report)
             ReportPrinter.ApplyTabStops(_rulers(1), _report)
             ReportPrinter.ApplyFormatting(_report, 1, 1)
-            ReportPrinter.WriteTitle2(StringTable.GetString(858426), 0, _report)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(858426), 0, _report)
 
             ReportPrinter.AddSectionEntry(41, 41, _sectionCount, _sectionList)
             ReportPrinter.ApplyTabStops(_rulers(11), _report)

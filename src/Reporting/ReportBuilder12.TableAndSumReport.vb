@@ -161,7 +161,7 @@ Partial Friend NotInheritable Class ReportBuilder12
                 ReportPrinter.ApplyTabStops(_rulers(1), _report)
                 ReportPrinter.ApplyFormatting(_report, 1, 1)
 
-                ReportPrinter.WriteTitle2(StringTable.GetString(867281), 0, _report)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(867281), 0, _report)
 
                 ReportPrinter.ApplyTabStops(_rulers(12), _report)
                 ReportPrinter.Invoke(StringTable.GetString(808514), 0, StringTable.GetString(808514), 0, StringTable.GetString(843027), 0, StringTable.GetString(650404), 0, StringTable.GetString(650404), 0, _report)

@@ -31,7 +31,7 @@ Namespace Reporting
                     ReportPrinter.ApplyTabStops(_rulers(1), _sheet)
 
                     ReportPrinter.ApplyFormatting(_sheet, 1, 1)
-                    ReportPrinter.WriteTitle2(StringTable.GetString(865157), 0, _sheet)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(865157), 0, _sheet)
                     ReportPrinter.ApplyTabStops(_rulers(10), _sheet)
 
                     ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(808561), 0, StringTable.GetString(808561), 0, StringTable.GetString(843027), 0, "", 0, StringTable.GetString(799489), 0, StringTable.GetString(799489), 0, _sheet)
@@ -114,7 +114,7 @@ Namespace Reporting
                     ReportPrinter.ApplyTabStops(_rulers(1), _sheet)
 
                     ReportPrinter.ApplyFormatting(_sheet, 1, 1)
-                    ReportPrinter.WriteTitle2(StringTable.GetString(865220), 0, _sheet)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(865220), 0, _sheet)
                     ReportPrinter.ApplyTabStops(_rulers(8), _sheet)
 
                     ReportPrinter.Invoke(StringTable.GetString(840588), 0, StringTable.GetString(843027), 0, "", 0, "", 0, "", 0, _sheet)
@@ -185,7 +185,7 @@ Namespace Reporting
             ReportPrinter.WriteTitleBlock(_sheet)
             ReportPrinter.ApplyTabStops(_rulers(1), _sheet)
             ReportPrinter.ApplyFormatting(_sheet, 1, 1)
-            ReportPrinter.WriteTitle2(StringTable.GetString(865697), 0, _sheet)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(865697), 0, _sheet)
             ReportPrinter.ApplyFormatting(_sheet, 0, 0)
 
             ' The opening and closing strings are added only after every term has been joined.

@@ -11,7 +11,7 @@ Namespace Reporting
             ReportPrinter.ApplyTabStops(_rulers(1), _sheet)
             ReportPrinter.ApplyFormatting(_sheet, 1, 1)
             _sheet.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(865766), 0, _sheet)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(865766), 0, _sheet)
             ReportPrinter.ApplyTabStops(_rulers(4), _sheet)
             ReportPrinter.WriteRow("", 0, StringTable.GetString(584088), 0, StringTable.GetString(340974), 0, StringTable.GetString(843027), 0, "", 0, "", 0, StringTable.GetString(824216), 0, _sheet)
             ReportPrinter.WriteRow(StringTable.GetString(584088), 0, StringTable.GetString(797856), 0, StringTable.GetString(797856), 0, StringTable.GetString(843034), 0, StringTable.GetString(950567), 0, StringTable.GetString(1135969), 0, StringTable.GetString(647241), 0, _sheet)
@@ -54,7 +54,7 @@ Namespace Reporting
             ReportPrinter.ApplyTabStops(_rulers(1), _sheet)
             ReportPrinter.ApplyFormatting(_sheet, 1, 1)
             _sheet.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(865872), 0, _sheet)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(865872), 0, _sheet)
             ReportPrinter.ApplyTabStops(_rulers(7), _sheet)
             ReportPrinter.WriteCells("", 0, "", 0, StringTable.GetString(1183932), 0, StringTable.GetString(799954), 0, _sheet)
             ReportPrinter.WriteCells(StringTable.GetString(348075), 0, StringTable.GetString(797856), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, _sheet)

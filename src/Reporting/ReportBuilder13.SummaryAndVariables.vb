@@ -14,7 +14,7 @@ Namespace Reporting
             ReportPrinter.ApplyTabStops(_rulers(1), _sheet)
             ReportPrinter.ApplyFormatting(_sheet, 1, 1)
             _sheet.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(676010), 0, _sheet)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(676010), 0, _sheet)
             ReportPrinter.AddSectionEntry(16, 16, _sectionCount, Sections)
 
             ReportPrinter.ApplyTabStops(_rulers(11), _sheet)
@@ -75,7 +75,7 @@ Namespace Reporting
             ReportPrinter.ApplyTabStops(_rulers(1), _sheet)
             ReportPrinter.ApplyFormatting(_sheet, 1, 1)
             _sheet.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(576077), 0, _sheet)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(576077), 0, _sheet)
             ReportPrinter.AddSectionEntry(11, 11, _sectionCount, Sections)
 
             ReportPrinter.ApplyTabStops(_rulers(6), _sheet)

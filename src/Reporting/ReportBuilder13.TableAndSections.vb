@@ -63,7 +63,7 @@ Partial Friend NotInheritable Class ReportBuilder13
 
         ReportPrinter.ApplyTabStops(_rulers(1), _sheet)
         ReportPrinter.ApplyFormatting(_sheet, 1, 1)
-        ReportPrinter.WriteTitle2(StringTable.GetString(858426), 0, _sheet)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(858426), 0, _sheet)
 
         ReportPrinter.AddSectionEntry(35, 35, _sectionCount, Sections)
 

@@ -7,7 +7,7 @@ Partial Friend NotInheritable Class ReportBuilder13
         ReportPrinter.WriteTitleBlock(_sheet)
         ReportPrinter.ApplyTabStops(_rulers(14), _sheet)
         ReportPrinter.ApplyFormatting(_sheet, 1, 1)
-        ReportPrinter.WriteTitle2(StringTable.GetString(866377), 0, _sheet)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(866377), 0, _sheet)
         ReportPrinter.ApplyFormatting(_sheet, 1, 1)
         ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(647241), 0, StringTable.GetString(959441), 0, StringTable.GetString(959441), 0, _sheet)
         ReportPrinter.Invoke(StringTable.GetString(950907), 0, "", 0, StringTable.GetString(843027), 0, StringTable.GetString(959460), 0, StringTable.GetString(959395), 0, _

@@ -18,7 +18,7 @@ Namespace Reporting
 
                     Call ReportPrinter.ApplyFormatting(_sheet, 1, 1)
 
-                    ReportPrinter.WriteTitle2(StringTable.GetString(865809), 0, _sheet)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(865809), 0, _sheet)
 
                     ReportPrinter.ApplyTabStops(_rulers(3), _sheet)
 

@@ -14,7 +14,7 @@ Namespace Reporting
                     ProgressReporter.DoEvents()
                     ReportPrinter.ApplyTabStops(_rulers(1), _sheet)
                     ReportPrinter.ApplyFormatting(_sheet, 1, 1)
-                    ReportPrinter.WriteTitle2(StringTable.GetString(865923), 0, _sheet)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(865923), 0, _sheet)
                     ReportPrinter.ApplyTabStops(_rulers(5), _sheet)
                     ReportPrinter.Invoke("", 0, StringTable.GetString(201726), 0, StringTable.GetString(942393), 0, StringTable.GetString(416322) & Data.Method & StringTable.GetString(29085), 0, StringTable.GetString(416393) & Data.Method & StringTable.GetString(29085), 0, _sheet)
                     ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(824648), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, _sheet)
@@ -102,7 +102,7 @@ Namespace Reporting
             ReportPrinter.WriteTitleBlock(_sheet)
             ReportPrinter.ApplyTabStops(_rulers(13), _sheet)
             ReportPrinter.ApplyFormatting(_sheet, 1, 1)
-            ReportPrinter.WriteTitle2(StringTable.GetString(866320), 0, _sheet)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(866320), 0, _sheet)
             ReportPrinter.ApplyFormatting(_sheet, 1, 1)
 
             ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(959378), 0, "", 0, "", 0, _sheet)

@@ -141,7 +141,7 @@ Partial Friend NotInheritable Class ReportBuilder14
                 _document.TitleRuler = _rulers(2) : ReportPrinter.WriteTitleBlock(_document)
                 ReportPrinter.ApplyTabStops(_rulers(1), _document)
                 ReportPrinter.ApplyFormatting(_document, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(865318), 0, _document)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(865318), 0, _document)
                 ReportPrinter.WriteBlankLine(_document)
                 ReportPrinter.ApplyTabStops(FAF, _document)
                 ReportPrinter.Invoke("", 0, StringTable.GetString(463147), 0, StringTable.GetString(650404), 0, "", 0, StringTable.GetString(863924), 0, _document)

@@ -128,7 +128,7 @@ Namespace Reporting
 
             ReportPrinter.ApplyTabStops(_rulers(1), _document)
             ReportPrinter.ApplyFormatting(_document, 1, 1)
-            ReportPrinter.WriteTitle2(Titl, 0, _document)
+            ReportPrinter.WriteSectionTitle(Titl, 0, _document)
             ReportPrinter.WriteBlankLine(_document)
 
             ReportPrinter.ApplyTabStops(LRules, _document)

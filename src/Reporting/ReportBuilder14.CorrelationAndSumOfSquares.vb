@@ -172,7 +172,7 @@ Partial Friend NotInheritable Class ReportBuilder14
             Call ReportPrinter.ApplyTabStops(_rulers(1), _document)
             Call ReportPrinter.ApplyFormatting(_document, 1, 1)
 
-            Call ReportPrinter.WriteTitle2(StringTable.GetString(867281), 0, _document)
+            Call ReportPrinter.WriteSectionTitle(StringTable.GetString(867281), 0, _document)
             Call ReportPrinter.ApplyTabStops(ruler, _document)
             Call ReportPrinter.WriteCells(StringTable.GetString(808514), 0, StringTable.GetString(808514), 0, StringTable.GetString(647241), 0, StringTable.GetString(647241), 0, _document)
             Call ReportPrinter.WriteCells(StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, StringTable.GetString(340963), 0, StringTable.GetString(247822), 0, _document)

@@ -34,7 +34,7 @@ Partial Friend NotInheritable Class ReportBuilder14
 
                 Call ReportPrinter.ApplyTabStops(_rulers(1), _document)
                 Call ReportPrinter.ApplyFormatting(_document, 1, 1)
-                Call ReportPrinter.WriteTitle2(StringTable.GetString(867185), 0, _document)
+                Call ReportPrinter.WriteSectionTitle(StringTable.GetString(867185), 0, _document)
 
                 Call ReportPrinter.SetRulerSixTabStops(_rulers(13), 7, 0.5, 1.5, 2.1, 2.6, 3.5, 3.6, 6, 0, 1, 1, 1, 1, 0, 0)
                 Call ReportPrinter.ApplyTabStops(_rulers(13), _document)
@@ -138,7 +138,7 @@ Partial Friend NotInheritable Class ReportBuilder14
         Call ReportPrinter.ApplyTabStops(_rulers(1), _document)
 
         Call ReportPrinter.ApplyFormatting(_document, 1, 1)
-        Call ReportPrinter.WriteTitle2(notesTitle, 0, _document)
+        Call ReportPrinter.WriteSectionTitle(notesTitle, 0, _document)
 
         Call ReportPrinter.WriteBlankLine(_document)
 

@@ -31,7 +31,7 @@ Partial Friend NotInheritable Class ReportBuilder14
         Call ReportPrinter.ApplyTabStops(_rulers(1), _document)
         Call ReportPrinter.ApplyFormatting(_document, 1, 1)
 
-        Call ReportPrinter.WriteTitle2(StringTable.GetString(655586) & If(Not _includeFitStats, StringTable.GetString(1163986), ""), 0, _document)
+        Call ReportPrinter.WriteSectionTitle(StringTable.GetString(655586) & If(Not _includeFitStats, StringTable.GetString(1163986), ""), 0, _document)
         Call ReportPrinter.ApplyTabStops(ruler, _document)
 
         Call ReportPrinter.WriteRow(StringTable.GetString(556896), 0, StringTable.GetString(119935), 0, StringTable.GetString(1164001), 0,
@@ -102,7 +102,7 @@ Partial Friend NotInheritable Class ReportBuilder14
                     Call ReportPrinter.WriteTitleBlock(_document)
                     Call ReportPrinter.ApplyTabStops(_rulers(1), _document)
                     Call ReportPrinter.ApplyFormatting(_document, 1, 1)
-                    Call ReportPrinter.WriteTitle2(StringTable.GetString(655586) & If(Not _includeFitStats, StringTable.GetString(1163986), ""), 0, _document)
+                    Call ReportPrinter.WriteSectionTitle(StringTable.GetString(655586) & If(Not _includeFitStats, StringTable.GetString(1163986), ""), 0, _document)
                     Call ReportPrinter.ApplyTabStops(ruler, _document)
                     Call ReportPrinter.WriteRow(StringTable.GetString(556896), 0, StringTable.GetString(119935), 0, StringTable.GetString(1164001), 0,
                                                 "", 0, "", 0, "", 0, "", 0, "", 0, _document)

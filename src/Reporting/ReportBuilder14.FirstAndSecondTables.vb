@@ -60,7 +60,7 @@ Namespace Reporting
                     Call ReportPrinter.ApplyFormatting(_document, 1, 1)
 
                     sTitle = StringTable.GetString(1165030)
-                    Call ReportPrinter.WriteTitle2(sTitle, 0, _document)
+                    Call ReportPrinter.WriteSectionTitle(sTitle, 0, _document)
 
                     Call ReportPrinter.WriteBlankLine(_document)
 
@@ -182,7 +182,7 @@ Namespace Reporting
                     Call ReportPrinter.WriteTitleBlock(_document)
                     Call ReportPrinter.ApplyTabStops(_rulers(1), _document)
                     Call ReportPrinter.ApplyFormatting(_document, 1, 1)
-                    Call ReportPrinter.WriteTitle2(StringTable.GetString(1165183), 0, _document)
+                    Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1165183), 0, _document)
                     Call ReportPrinter.ApplyTabStops(SectionRuler, _document)
 
                     Call ReportPrinter.WriteCells(StringTable.GetString(841897), 0, _

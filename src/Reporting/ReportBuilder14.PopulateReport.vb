@@ -51,7 +51,7 @@ Partial Friend NotInheritable Class ReportBuilder14
 			Call ReportPrinter.ApplyTabStops(rst, _document)
 			With _document
 				ReportPrinter.ApplyFormatting(_document, 1, 1)
-				ReportPrinter.WriteTitle2(StringTable.GetString(597571), 0, _document) ' column one
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(597571), 0, _document) ' column one
 				ReportPrinter.WriteCells("", 0, StringTable.GetString(804804), 0, "", 0, StringTable.GetString(800326), 0, _document)
 				ReportPrinter.WriteCells(StringTable.GetString(348075), 0, StringTable.GetString(899391), 0, StringTable.GetString(799954), 0, StringTable.GetString(1164498), 0, _document)
 				' The rows are judged against AlphaAssumptions but this header shows

@@ -23,7 +23,7 @@ Partial Friend NotInheritable Class ReportBuilder14
             ReportPrinter.WriteTitleBlock(_document)
             ReportPrinter.ApplyTabStops(_rulers(1), _document)
             ReportPrinter.ApplyFormatting(_document, 1, 1)
-            ReportPrinter.WriteTitle2(StringTable.GetString(655586), 0, _document)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(655586), 0, _document)
             ' The title block uses the shared rulers, so the local column ruler must be applied
             ' before the header rows.
             ReportPrinter.ApplyTabStops(ruler, _document)
@@ -117,7 +117,7 @@ Partial Friend NotInheritable Class ReportBuilder14
             ReportPrinter.WriteTitleBlock(_document)
             ReportPrinter.ApplyTabStops(_rulers(1), _document)
             ReportPrinter.ApplyFormatting(_document, 1, 1)
-            ReportPrinter.WriteTitle2(StringTable.GetString(1164158), 0, _document)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(1164158), 0, _document)
             ReportPrinter.ApplyTabStops(ruler, _document)
             ReportPrinter.WriteCells("", 0, StringTable.GetString(953401), 0, StringTable.GetString(953401), 0, _document)
             ReportPrinter.WriteCells("", 0, StringTable.GetString(642769), 0, StringTable.GetString(823008), 0, _document)

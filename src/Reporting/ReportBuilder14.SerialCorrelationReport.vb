@@ -32,7 +32,7 @@ Partial NotInheritable Class ReportBuilder14
         _document.TitleRuler = _rulers(2)
         ReportPrinter.WriteTitleBlock(_document)
         ReportPrinter.ApplyFormatting(_document, 1, 1)
-        ReportPrinter.WriteTitle2(StringTable.GetString(1164581), 0, _document)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(1164581), 0, _document)
 
         'Actual data table
         ReportPrinter.WriteBlankLine(_document)
@@ -59,7 +59,7 @@ Partial NotInheritable Class ReportBuilder14
 
         ReportPrinter.ApplyFormatting(_document, 1, 1)
         _document.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(StringTable.GetString(769160), 0, _document)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(769160), 0, _document)
         ReportPrinter.WriteBlankLine(_document)
         _model.DW.MaxN = ReportSettings.MaxDurbinWatsonN
         ' When N exceeds the limit, the warning replaces the whole table and ComputeDurbinWatson

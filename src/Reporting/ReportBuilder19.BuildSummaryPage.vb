@@ -18,7 +18,7 @@ Partial Friend Class ReportBuilder19
         ReportPrinter.ApplyFormatting(_headerType, 1, 1)
         _headerType.FirstSectionTitle = 1
 
-        ReportPrinter.WriteTitle2(StringTable.GetString(634084), 0, _headerType)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(634084), 0, _headerType)
         ReportPrinter.AddSectionEntry(16, 16, _activeSections, _sections)
         ReportPrinter.WriteBlankLine(_headerType)
 

@@ -41,7 +41,7 @@ Partial Friend NotInheritable Class ReportBuilder19
                 ReportPrinter.ApplyFormatting( _
                     _headerType, 1, 1)
 
-                ReportPrinter.WriteTitle2(StringTable.GetString(13254), 0, _headerType)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(13254), 0, _headerType)
 
                 ReportPrinter.WriteBlankLine(_headerType)
 

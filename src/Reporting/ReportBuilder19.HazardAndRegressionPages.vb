@@ -33,7 +33,7 @@ Namespace Reporting
                     ReportPrinter.WriteTitleBlock(_headerType)
                     ReportPrinter.ApplyTabStops(_rulers(9), _headerType)
                     ReportPrinter.ApplyFormatting(_headerType, 1, 1)
-                    ReportPrinter.WriteTitle2(StringTable.GetString(654135), 0, _headerType)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(654135), 0, _headerType)
 
                     '***** write out the title line     """
                     ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(802546), 0, StringTable.GetString(166081), 0, StringTable.GetString(100926), 0, StringTable.GetString(958939), 0, StringTable.GetString(802546), 0, _headerType)
@@ -111,7 +111,7 @@ Namespace Reporting
                             ReportPrinter.ApplyFormatting(_headerType, 1, 1)
                             PF = _notesPanel
                             NoteWriter.AppendText(PF.RichTextBox_Notes, StringTable.GetString(867555))
-                            ReportPrinter.WriteTitle2(StringTable.GetString(867555), 0, _headerType) 'Title
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(867555), 0, _headerType) 'Title
                             ReportPrinter.WriteBlankLine(_headerType)
                             ReportPrinter.ApplyTabStops(_rulers(15), _headerType)
                             ' The extra heading line appears only when NF is 1.

@@ -27,7 +27,7 @@ Partial Friend NotInheritable Class ReportBuilder19
                 ReportPrinter.WriteTitleBlock(_headerType)
                 ReportPrinter.ApplyTabStops(_rulers(13), _headerType)
                 ReportPrinter.ApplyFormatting(_headerType, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(654051), 0, _headerType)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(654051), 0, _headerType)
                 ReportPrinter.ApplyFormatting(_headerType, 1, 1)
                 ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(959378), 0, "", 0, "", 0, _headerType)
                 ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(959395), 0, "", 0, "", 0, _headerType)

@@ -25,7 +25,7 @@ Namespace Reporting
                     Call ProgressReporter.DoEvents()
                     Call ReportPrinter.ApplyTabStops(_rulers(1), _headerType)
                     Call ReportPrinter.ApplyFormatting(_headerType, 1, 1)
-                    Call ReportPrinter.WriteTitle2(StringTable.GetString(867281), 0, _headerType)
+                    Call ReportPrinter.WriteSectionTitle(StringTable.GetString(867281), 0, _headerType)
                     Call ReportPrinter.WriteBlankLine(_headerType)
                     Call ReportPrinter.ApplyTabStops(_rulers(8), _headerType)
                     Call ReportPrinter.Invoke(StringTable.GetString(840588), 0, StringTable.GetString(840588), 0, StringTable.GetString(843027), 0, StringTable.GetString(650404), 0, StringTable.GetString(650404), 0, _headerType)
@@ -119,7 +119,7 @@ Namespace Reporting
 
             _headerType.FirstSectionTitle = 1
 
-            Call ReportPrinter.WriteTitle2(StringTable.GetString(867446), 0, _headerType)
+            Call ReportPrinter.WriteSectionTitle(StringTable.GetString(867446), 0, _headerType)
             Call ReportPrinter.WriteBlankLine(_headerType)
             Call ReportPrinter.ApplyFormatting(_headerType, 0, 0)
 

@@ -50,7 +50,7 @@ Namespace Reporting
 
             Select Case _tableRows
                 Case 421
-                    ReportPrinter.WriteTitle2(StringTable.GetString(662225), 0, _headerType)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(662225), 0, _headerType)
                     ReportPrinter.ApplyFormatting(_headerType, 0, 0)
                     ReportPrinter.WriteCells(StringTable.GetString(961614) & solvingText, 0, _headerType)
                     ' These lines appear only when _tableColumns is nonzero. The _chartItems(9)
@@ -77,7 +77,7 @@ Namespace Reporting
                     testLabel = StringTable.GetString(962017)
 
                 Case 422
-                    ReportPrinter.WriteTitle2(StringTable.GetString(962048), 0, _headerType)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(962048), 0, _headerType)
                     ReportPrinter.ApplyFormatting(_headerType, 0, 0)
                     ReportPrinter.WriteCells(StringTable.GetString(961614) & solvingText, 0, _headerType)
                     If _tableColumns <> 0 Then
@@ -101,7 +101,7 @@ Namespace Reporting
                     testLabel = StringTable.GetString(962322)
 
                 Case 423
-                    ReportPrinter.WriteTitle2(StringTable.GetString(962345), 0, _headerType)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(962345), 0, _headerType)
                     ReportPrinter.ApplyFormatting(_headerType, 0, 0)
                     ReportPrinter.WriteCells(StringTable.GetString(962507) & solvingText, 0, _headerType)
                     If _tableColumns <> 0 Then

@@ -62,7 +62,7 @@ Namespace Reporting
 					ReportPrinter.ApplyFormatting(_headerType, 1, 1)
 
 					NoteWriter.AppendText(_notesPanel.RichTextBox_Notes, StringTable.GetString(659918))
-					ReportPrinter.WriteTitle2(StringTable.GetString(659918), 0, _headerType)
+					ReportPrinter.WriteSectionTitle(StringTable.GetString(659918), 0, _headerType)
 					ReportPrinter.ApplyTabStops(_rulers(16), _headerType)
 					ReportPrinter.Invoke("", 0, "", 0, StringTable.GetString(958769), 0, "", 0, "", 0, "", 0, _headerType)
 					ReportPrinter.Invoke("", 0, "", 0, StringTable.GetString(958778), 0, "", 0, StringTable.GetString(958778), 0, "", 0, _headerType)
@@ -142,7 +142,7 @@ Namespace Reporting
 					ReportPrinter.ApplyFormatting(_headerType, 1, 1)
 
 					NoteWriter.AppendText(_notesPanel.RichTextBox_Notes, StringTable.GetString(960361))
-					ReportPrinter.WriteTitle2(StringTable.GetString(960361), 0, _headerType)
+					ReportPrinter.WriteSectionTitle(StringTable.GetString(960361), 0, _headerType)
 					ReportPrinter.ApplyTabStops(_rulers(16), _headerType)
 
 					' ReDim clears both arrays on every page. Columns 4, 6 and 8 and

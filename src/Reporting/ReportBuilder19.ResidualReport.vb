@@ -72,10 +72,10 @@ Namespace Reporting
 
                         If _layoutVariant = 1 Then
                             NoteWriter.AppendText(_notesPanel.RichTextBox_Notes, StringTable.GetString(659959))
-                            ReportPrinter.WriteTitle2(StringTable.GetString(659959), 0, _headerType)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(659959), 0, _headerType)
                         Else
                             NoteWriter.AppendText(_notesPanel.RichTextBox_Notes, StringTable.GetString(867712))
-                            ReportPrinter.WriteTitle2(StringTable.GetString(867712), 0, _headerType)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(867712), 0, _headerType)
                         End If
                         ReportPrinter.ApplyTabStops(_rulers(16), _headerType)
 

@@ -50,7 +50,7 @@ Partial Friend NotInheritable Class ReportBuilder19
                         ReportPrinter.WriteTitleBlock(_headerType)
                         ReportPrinter.ApplyTabStops(_rulers(1), _headerType)
                         ReportPrinter.ApplyFormatting(_headerType, 1, 1)
-                        ReportPrinter.WriteTitle2(StringTable.GetString(582578), 0, _headerType)
+                        ReportPrinter.WriteSectionTitle(StringTable.GetString(582578), 0, _headerType)
                         ReportPrinter.WriteBlankLine(_headerType)
                         ReportPrinter.AddSectionEntry(16, 16, _activeSections, _sections)
                         ReportPrinter.ApplyTabStops(_rulers(12), _headerType)

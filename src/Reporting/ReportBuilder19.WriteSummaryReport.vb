@@ -21,7 +21,7 @@ Partial Friend NotInheritable Class ReportBuilder19
                 ProgressReporter.DoEvents()
                 ReportPrinter.ApplyTabStops(_rulers(1), _headerType)
                 ReportPrinter.ApplyFormatting(_headerType, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(609790), 0, _headerType)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(609790), 0, _headerType)
                 ReportPrinter.WriteBlankLine(_headerType)
                 ReportPrinter.ApplyTabStops(_rulers(3), _headerType)
                 ReportPrinter.WriteRow("", 0, StringTable.GetString(201726), 0, "", 0, StringTable.GetString(884549), 0, "", 0, "", 0, StringTable.GetString(50054), 0, _headerType)

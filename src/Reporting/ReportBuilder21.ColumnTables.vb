@@ -22,7 +22,7 @@ Partial Friend NotInheritable Class ReportBuilder21
         Else
             FooterLine &= StringTable.GetString(341581)
         End If
-        ReportPrinter.WriteTitle2(FooterLine, 0, Sheet)
+        ReportPrinter.WriteSectionTitle(FooterLine, 0, Sheet)
         ReportPrinter.WriteBlankLine(Sheet)
         ReDim RowValues(0 To 11)
         ReDim RowTexts(0 To 11)

@@ -203,7 +203,7 @@ Partial Friend NotInheritable Class ReportBuilder21
 		Else
 			FooterLine = StringTable.GetString(753107)
 		End If
-		Call ReportPrinter.WriteTitle2(FooterLine, 0, Sheet)
+		Call ReportPrinter.WriteSectionTitle(FooterLine, 0, Sheet)
 		Call ReportPrinter.ApplyTabStops(_rulers(6), Sheet)
 		Call ReportPrinter.ApplyFormatting(Sheet, 1, 1)
 		Call ReportPrinter.WriteBlankLine(Sheet)

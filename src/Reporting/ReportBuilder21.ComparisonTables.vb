@@ -38,7 +38,7 @@ Partial Friend NotInheritable Class ReportBuilder21
 			FooterLine = FooterLine & StringTable.GetString(341581)
 		End If
 
-		ReportPrinter.WriteTitle2(FooterLine, 0, Sheet)
+		ReportPrinter.WriteSectionTitle(FooterLine, 0, Sheet)
 
 		ReportPrinter.WriteBlankLine(Sheet)
 

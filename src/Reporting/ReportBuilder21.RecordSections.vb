@@ -38,7 +38,7 @@ Partial Friend NotInheritable Class ReportBuilder21
             Else
                 FooterLine = StringTable.GetString(753289)
             End If
-            ReportPrinter.WriteTitle2(FooterLine, 0, Sheet)
+            ReportPrinter.WriteSectionTitle(FooterLine, 0, Sheet)
             ReportPrinter.WriteBlankLine(Sheet)
             If TitleEnabled = 1 Then
                 ReportPrinter.ApplyFormatting(Sheet, 0, 0)

@@ -122,7 +122,7 @@ Partial Friend NotInheritable Class ReportBuilder21
                 FooterLine = StringTable.GetString(753154)
             End If
 
-            ReportPrinter.WriteTitle2(FooterLine, 0, Sheet)
+            ReportPrinter.WriteSectionTitle(FooterLine, 0, Sheet)
             ReportPrinter.WriteBlankLine(Sheet)
         Else
             ReportPrinter.WriteBlankLine(Sheet)

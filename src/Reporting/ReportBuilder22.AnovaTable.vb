@@ -13,7 +13,7 @@ Partial Friend NotInheritable Class ReportBuilder22
         Dim B() As Double = {0.0, 0.5, 1.4, 0.8, 1.0, 1.0, 0.8, 0.7, 0.7}
         ReportPrinter.BuildRulerFromSpacing(RT, BlankSpan, B, A) : _document.TitleRuler = _rulers(2) : ReportPrinter.WriteTitleBlock(_document) : ReportPrinter.ApplyTabStops(_rulers(1), _document)
         ReportPrinter.ApplyFormatting(_document, 1, 1)
-        ReportPrinter.WriteTitle2(ResourceStrings.GetText(1166655), 0, _document)
+        ReportPrinter.WriteSectionTitle(ResourceStrings.GetText(1166655), 0, _document)
         ReportPrinter.ApplyTabStops(RT, _document)
         ReportPrinter.WriteRow("", 0, "", 0, "", 0, ResourceStrings.GetText(799926), 0, ResourceStrings.GetText(204463), 0, "", 0, ResourceStrings.GetText(799954), 0, ResourceStrings.GetText(797452), 0, _document)
         ReportPrinter.WriteRow(ResourceStrings.GetText(799228), 0, ResourceStrings.GetText(797856), 0, ResourceStrings.GetText(650404), 0, ResourceStrings.GetText(799939), 0, ResourceStrings.GetText(800021), 0, ResourceStrings.GetText(799438), 0, ResourceStrings.GetText(799963),
@@ -49,7 +49,7 @@ Partial Friend NotInheritable Class ReportBuilder22
             If _bootstrapReps = 1 Then
                 ' LinesOnPage is 0 only after a page filled, so the full header block is repeated
                 ' before the next row.
-                If LinesOnPage = 0 Then _document.TitleRuler = _rulers(2) : ReportPrinter.WriteTitleBlock(_document) : ReportPrinter.ApplyTabStops(_rulers(1), _document) : ReportPrinter.ApplyFormatting(_document, 1, 1) : ReportPrinter.WriteTitle2(ResourceStrings.GetText(1166655), 0, _document) : ReportPrinter.WriteBlankLine(_document) : ReportPrinter.ApplyTabStops(RT, _document) : ReportPrinter.WriteRow("", 0, "", 0, "", 0, ResourceStrings.GetText(799926), 0, ResourceStrings.GetText(204463), 0, "", 0, ResourceStrings.GetText(799954), 0, ResourceStrings.GetText(797452), 0, _document) : ReportPrinter.WriteRow(ResourceStrings.GetText(799228), 0, ResourceStrings.GetText(797856), 0, ResourceStrings.GetText(650404), 0, ResourceStrings.GetText(799939), 0, ResourceStrings.GetText(800021), 0, ResourceStrings.GetText(799438), 0, ResourceStrings.GetText(799963), 0, ResourceStrings.GetText(37189) & RegressionData.AlphaTestsStr & ResourceStrings.GetText(920129), 0, _document) : ReportPrinter.ApplyFormatting(_document, 0, 0)
+                If LinesOnPage = 0 Then _document.TitleRuler = _rulers(2) : ReportPrinter.WriteTitleBlock(_document) : ReportPrinter.ApplyTabStops(_rulers(1), _document) : ReportPrinter.ApplyFormatting(_document, 1, 1) : ReportPrinter.WriteSectionTitle(ResourceStrings.GetText(1166655), 0, _document) : ReportPrinter.WriteBlankLine(_document) : ReportPrinter.ApplyTabStops(RT, _document) : ReportPrinter.WriteRow("", 0, "", 0, "", 0, ResourceStrings.GetText(799926), 0, ResourceStrings.GetText(204463), 0, "", 0, ResourceStrings.GetText(799954), 0, ResourceStrings.GetText(797452), 0, _document) : ReportPrinter.WriteRow(ResourceStrings.GetText(799228), 0, ResourceStrings.GetText(797856), 0, ResourceStrings.GetText(650404), 0, ResourceStrings.GetText(799939), 0, ResourceStrings.GetText(800021), 0, ResourceStrings.GetText(799438), 0, ResourceStrings.GetText(799963), 0, ResourceStrings.GetText(37189) & RegressionData.AlphaTestsStr & ResourceStrings.GetText(920129), 0, _document) : ReportPrinter.ApplyFormatting(_document, 0, 0)
 
                 ' Sequential sum of squares is SSModel minus R2 * Sst, floored at 0 to absorb
                 ' rounding; for example, 50 - 0.4 * 100 = 10.

@@ -36,7 +36,7 @@ Partial Friend NotInheritable Class ReportBuilder22
                 ReportPrinter.WriteTitleBlock(_document)
                 ReportPrinter.ApplyTabStops(_rulers(1), _document)
                 ReportPrinter.ApplyFormatting(_document, 1, 1)
-                ReportPrinter.WriteTitle2(TitleOut, 0, _document)
+                ReportPrinter.WriteSectionTitle(TitleOut, 0, _document)
                 ReportPrinter.WriteBlankLine(_document)
                 ReportPrinter.ApplyTabStops(RL, _document)
                 ReportPrinter.ApplyFormatting(_document, 1, 0)

@@ -48,7 +48,7 @@ Namespace Reporting
                     Call ReportPrinter.WriteTitleBlock(_document)
                     Call ReportPrinter.ApplyTabStops(_rulers(1), _document)
                     Call ReportPrinter.ApplyFormatting(_document, 1, 1)
-                    Call ReportPrinter.WriteTitle2(StringTable.GetString(1163431), 0, _document)
+                    Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1163431), 0, _document)
                     ' The title uses _rulers(1) tab stops. The switch to WPR must come before the
                     ' heading rows so they line up with the data cells.
                     Call ReportPrinter.ApplyTabStops(WPR, _document)
@@ -130,7 +130,7 @@ Namespace Reporting
                     Call ReportPrinter.WriteTitleBlock(_document)
                     Call ReportPrinter.ApplyTabStops(_rulers(1), _document)
                     Call ReportPrinter.ApplyFormatting(_document, 1, 1)
-                    Call ReportPrinter.WriteTitle2(StringTable.GetString(865367), 0, _document)
+                    Call ReportPrinter.WriteSectionTitle(StringTable.GetString(865367), 0, _document)
                     Call ReportPrinter.WriteBlankLine(_document)
                     Call ReportPrinter.ApplyTabStops(WPR, _document)
                     ' The first cell of this heading row is left empty so the label rows below it

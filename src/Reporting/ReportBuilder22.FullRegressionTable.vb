@@ -23,7 +23,7 @@ Namespace Reporting
 				Call ReportPrinter.WriteTitleBlock(_document)
 				Call ReportPrinter.ApplyTabStops(_rulers(1), _document)
 				ReportPrinter.ApplyFormatting(_document, 1, 1)
-				Call ReportPrinter.WriteTitle2(StringTable.GetString(655586), 0, _document)
+				Call ReportPrinter.WriteSectionTitle(StringTable.GetString(655586), 0, _document)
 				' Column headings and data rows use the ruler built above; the title before them
 				' uses the shared rulers.
 				Call ReportPrinter.ApplyTabStops(ruler, _document)
@@ -94,7 +94,7 @@ Namespace Reporting
 				Call ReportPrinter.WriteTitleBlock(_document)
 				Call ReportPrinter.ApplyTabStops(_rulers(1), _document)
 				ReportPrinter.ApplyFormatting(_document, 1, 1)
-				Call ReportPrinter.WriteTitle2(StringTable.GetString(1164158), 0, _document)
+				Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1164158), 0, _document)
 				Call ReportPrinter.ApplyTabStops(ruler, _document)
 
 				Call ReportPrinter.WriteCells("", 0, StringTable.GetString(953401), 0, StringTable.GetString(953401), 0, _document)

@@ -47,7 +47,7 @@ Partial Friend NotInheritable Class ReportBuilder22
 
                 ReportPrinter.ApplyFormatting(_document, 1, 1)
 
-                Call ReportPrinter.WriteTitle2(StringTable.GetString(1247177), 0, _document)
+                Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1247177), 0, _document)
 
                 Call ReportPrinter.WriteBlankLine(_document)
 
@@ -136,7 +136,7 @@ Partial Friend NotInheritable Class ReportBuilder22
 
                 ReportPrinter.ApplyFormatting(_document, 1, 1)
 
-                Call ReportPrinter.WriteTitle2(StringTable.GetString(1247438), 0, _document)
+                Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1247438), 0, _document)
 
                 Call ReportPrinter.WriteBlankLine(_document)
 

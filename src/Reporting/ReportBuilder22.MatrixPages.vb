@@ -39,7 +39,7 @@ Partial Friend NotInheritable Class ReportBuilder22
                 ' Formatting is on for the heading lines only and is switched off before the data
                 ' rows.
                 ReportPrinter.ApplyFormatting(_document, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(201097), 0, _document)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(201097), 0, _document)
                 ReportPrinter.ApplyTabStops(ruler, _document)
                 ReportPrinter.WriteCells("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, _document)
 

@@ -37,7 +37,7 @@ Partial Friend NotInheritable Class ReportBuilder22
 		' the data rows.
 		ReportPrinter.ApplyFormatting(_document, 1, 1)
 
-		ReportPrinter.WriteTitle2(StringTable.GetString(597571), 0, _document)
+		ReportPrinter.WriteSectionTitle(StringTable.GetString(597571), 0, _document)
 		ReportPrinter.WriteCells("", 0, StringTable.GetString(804804), 0, "", 0, StringTable.GetString(800326), 0, _document)
 
 		ReportPrinter.WriteCells(StringTable.GetString(348075), 0, StringTable.GetString(899391), 0, StringTable.GetString(799954), 0, StringTable.GetString(1164498), 0, _document)

@@ -204,7 +204,7 @@ Partial Friend NotInheritable Class ReportBuilder22
                 ReportPrinter.WriteTitleBlock(_document)
                 ReportPrinter.ApplyTabStops(_rulers(1), _document)
                 ReportPrinter.ApplyFormatting(_document, 1, 1)
-                ReportPrinter.WriteTitle2(Tab & "Matrix of Variance Inflation Factors (VIF's)", 0, _document)
+                ReportPrinter.WriteSectionTitle(Tab & "Matrix of Variance Inflation Factors (VIF's)", 0, _document)
                 ReportPrinter.WriteBlankLine(_document)
 
                 '                    {this sets up the dimension and displays the header}

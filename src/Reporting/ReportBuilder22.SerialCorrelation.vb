@@ -37,7 +37,7 @@ Partial Friend NotInheritable Class ReportBuilder22
 
       'Header
       ReportPrinter.ApplyFormatting(_document, 1, 1)
-      ReportPrinter.WriteTitle2(StringTable.GetString(1164581), 0, _document)
+      ReportPrinter.WriteSectionTitle(StringTable.GetString(1164581), 0, _document)
       ReportPrinter.WriteBlankLine(_document)
       ReportPrinter.ApplyTabStops(ruler1, _document)
       ReportPrinter.Invoke("", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, _document)
@@ -66,7 +66,7 @@ Partial Friend NotInheritable Class ReportBuilder22
       ReportPrinter.ApplyFormatting(_document, 1, 1)
       ' The title flag is set again before the second title of this section.
       _document.FirstSectionTitle = 1
-      ReportPrinter.WriteTitle2(StringTable.GetString(953790), 0, _document)
+      ReportPrinter.WriteSectionTitle(StringTable.GetString(953790), 0, _document)
       ReportPrinter.WriteBlankLine(_document)
 
       Results.DW.MaxN = ReportSettings.DurbinWatsonMaxN

@@ -28,7 +28,7 @@ Namespace Reporting
 					ReportPrinter.WriteTitleBlock(_document)
 					ReportPrinter.ApplyTabStops(_rulers(1), _document)
 					ReportPrinter.ApplyFormatting(_document, 1, 1)
-					ReportPrinter.WriteTitle2(StringTable.GetString(865479), 0, _document)
+					ReportPrinter.WriteSectionTitle(StringTable.GetString(865479), 0, _document)
 					ReportPrinter.WriteBlankLine(_document)
 					ReportPrinter.ApplyTabStops(TitleRuler, _document)
 					ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(863256), 0, StringTable.GetString(863256), 0, StringTable.GetString(863256), 0, StringTable.GetString(853160), 0, StringTable.GetString(853160), 0, StringTable.GetString(853160), 0, _document)

@@ -51,7 +51,7 @@ Namespace Reporting
 
                     Call ReportPrinter.ApplyTabStops(_rulers(1), _document)
                     Call ReportPrinter.ApplyFormatting(_document, 1, 1)
-                    Call ReportPrinter.WriteTitle2(title, 0, _document)
+                    Call ReportPrinter.WriteSectionTitle(title, 0, _document)
                     Call ReportPrinter.WriteBlankLine(_document)
                     Call ReportPrinter.ApplyTabStops(ruler, _document)
 

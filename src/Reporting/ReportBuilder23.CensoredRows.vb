@@ -63,10 +63,10 @@ Partial Friend NotInheritable Class ReportBuilder23
                         If _modelVariant = 1 Then
                             ' The same note goes to the notes panel and to the report title.
                             NoteWriter.AppendText(_notesPanel.RichTextBox_Notes, StringTable.GetString(659959))
-                            ReportPrinter.WriteTitle2(StringTable.GetString(659959), 0, _header)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(659959), 0, _header)
                         Else
                             NoteWriter.AppendText(_notesPanel.RichTextBox_Notes, StringTable.GetString(867712))
-                            ReportPrinter.WriteTitle2(StringTable.GetString(867712), 0, _header)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(867712), 0, _header)
                         End If
                         ReportPrinter.ApplyTabStops(_rulers(16), _header)
                         ReDim _headerRow(8)

@@ -24,7 +24,7 @@ Partial Friend NotInheritable Class ReportBuilder23
                 ReportPrinter.ApplyTabStops(_rulers(1), _header)
                 ReportPrinter.ApplyFormatting(_header, 1, 1)
 
-                ReportPrinter.WriteTitle2(StringTable.GetString(13254), 0, _header)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(13254), 0, _header)
 
                 ReportPrinter.WriteBlankLine(_header)
 

@@ -69,7 +69,7 @@ Partial Friend NotInheritable Class ReportBuilder23
                             Call ReportPrinter.WriteTitleBlock(_header)
                             Call ReportPrinter.ApplyTabStops(_rulers(1), _header)
                             Call ReportPrinter.ApplyFormatting(_header, 1, 1)
-                            Call ReportPrinter.WriteTitle2(StringTable.GetString(582578), 0, _header)
+                            Call ReportPrinter.WriteSectionTitle(StringTable.GetString(582578), 0, _header)
                             Call ReportPrinter.WriteBlankLine(_header)
                             Call ReportPrinter.AddSectionEntry(16, 16, _sectionCount, _sections)
                             Call ReportPrinter.ApplyTabStops(_rulers(12), _header)

@@ -18,7 +18,7 @@ Partial Friend NotInheritable Class ReportBuilder23
                 Call ProgressReporter.DoEvents()
                 Call ReportPrinter.ApplyTabStops(_rulers(1), _header)
                 Call ReportPrinter.ApplyFormatting(_header, 1, 1)
-                Call ReportPrinter.WriteTitle2(StringTable.GetString(867281), 0, _header)
+                Call ReportPrinter.WriteSectionTitle(StringTable.GetString(867281), 0, _header)
                 Call ReportPrinter.WriteBlankLine(_header)
                 Call ReportPrinter.ApplyTabStops(_rulers(8), _header)
                 Call ReportPrinter.Invoke(StringTable.GetString(840588), 0, StringTable.GetString(840588), 0, _
@@ -91,7 +91,7 @@ Partial Friend NotInheritable Class ReportBuilder23
         Call ReportPrinter.ApplyTabStops(_rulers(1), _header)
         Call ReportPrinter.ApplyFormatting(_header, 1, 1)
         _header.FirstSectionTitle = 1
-        Call ReportPrinter.WriteTitle2(StringTable.GetString(867446), 0, _header)
+        Call ReportPrinter.WriteSectionTitle(StringTable.GetString(867446), 0, _header)
         Call ReportPrinter.WriteBlankLine(_header)
         Call ReportPrinter.ApplyFormatting(_header, 0, 0)
         _titleText = StringTable.GetString(959490) & _titleText & StringTable.GetString(561758)

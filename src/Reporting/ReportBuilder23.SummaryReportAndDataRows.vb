@@ -26,7 +26,7 @@ Partial Friend NotInheritable Class ReportBuilder23
     Call ReportPrinter.WriteTitleBlock(_header)
     Call ReportPrinter.ApplyTabStops(_rulers(9), _header)
     Call ReportPrinter.ApplyFormatting(_header, 1, 1)
-    Call ReportPrinter.WriteTitle2(StringTable.GetString(654135), 0, _header)
+    Call ReportPrinter.WriteSectionTitle(StringTable.GetString(654135), 0, _header)
     Call ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(802546), 0, StringTable.GetString(166081), 0, StringTable.GetString(100926), 0, StringTable.GetString(958939), 0, StringTable.GetString(802546), 0, _header)
     Call ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(632602), 0, StringTable.GetString(958960), 0, StringTable.GetString(884549), 0, StringTable.GetString(912726), 0, StringTable.GetString(215447), 0, _header)
     Call ReportPrinter.WriteRow(StringTable.GetString(553675), 0, _analysis.CensorName, 0, StringTable.GetString(912726), 0, StringTable.GetString(660732), 0, StringTable.GetString(660737), 0, StringTable.GetString(958979), 0, StringTable.GetString(958992), 0, _header)
@@ -80,7 +80,7 @@ Private Sub WriteDataRows()
      Call ReportPrinter.ApplyFormatting(_header, 1, 1)
      ' The title is also copied into the notes panel, once per page.
      Call NoteWriter.AppendText(_notesPanel.RichTextBox_Notes, StringTable.GetString(867555))
-     Call ReportPrinter.WriteTitle2(StringTable.GetString(867555), 0, _header)
+     Call ReportPrinter.WriteSectionTitle(StringTable.GetString(867555), 0, _header)
      Call ReportPrinter.WriteBlankLine(_header)
      Call ReportPrinter.ApplyTabStops(_rulers(15), _header)
      ' The extra heading line appears only when a covariate was added.

@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class ReportBuilder23
 				ReportPrinter.ApplyTabStops(_rulers(1), _header)
 				ReportPrinter.ApplyFormatting(_header, 1, 1)
 				
-				ReportPrinter.WriteTitle2(StringTable.GetString(609790), 0, _header)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(609790), 0, _header)
 				ReportPrinter.ApplyTabStops(_rulers(3), _header)
 				ReportPrinter.WriteRow("", 0, StringTable.GetString(201726), 0, "", 0, StringTable.GetString(884549), 0, "", 0, "", 0, StringTable.GetString(50054), 0, _header)
 				

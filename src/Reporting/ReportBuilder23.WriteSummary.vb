@@ -11,7 +11,7 @@ Partial Friend NotInheritable Class ReportBuilder23
 		ReportPrinter.ApplyTabStops(_rulers(1), _header)
 		ReportPrinter.ApplyFormatting(_header, 1, 1)
 		_header.FirstSectionTitle = 1
-		ReportPrinter.WriteTitle2(StringTable.GetString(634084), 0, _header)
+		ReportPrinter.WriteSectionTitle(StringTable.GetString(634084), 0, _header)
 		ReportPrinter.AddSectionEntry(16, 16, _sectionCount, _sections)
 		ReportPrinter.WriteBlankLine(_header)
 

@@ -23,7 +23,7 @@ Partial Friend NotInheritable Class ReportBuilder23
                 ReportPrinter.WriteTitleBlock(_header)
                 ReportPrinter.ApplyTabStops(_rulers(13), _header)
                 ReportPrinter.ApplyFormatting(_header, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(654051), 0, _header)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(654051), 0, _header)
                 ReportPrinter.ApplyFormatting(_header, 1, 1)
 
                 ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(959378), 0, "", 0, "", 0, _header)

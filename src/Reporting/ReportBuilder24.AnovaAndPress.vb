@@ -41,7 +41,7 @@ Namespace Reporting
             ReportPrinter.WriteTitleBlock(_header)
             ReportPrinter.ApplyTabStops(_rulers(1), _header)                 '## HEADING RULER
             ReportPrinter.ApplyFormatting(_header, 1, 1)       '## Reset Alignment
-            ReportPrinter.WriteTitle2(StringTable.GetString(655586), 0, _header)       '### Title Row
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(655586), 0, _header)       '### Title Row
             ReportPrinter.ApplyTabStops(R, _header)                                 '## COL HEADINGS RULER
             ' Blank cells keep the upper heading line aligned with the column ruler, so only some
             ' columns get a heading on this line.
@@ -148,7 +148,7 @@ Namespace Reporting
             ReportPrinter.WriteTitleBlock(_header)
             ReportPrinter.ApplyTabStops(_rulers(1), _header)                 '## HEADING RULER
             ReportPrinter.ApplyFormatting(_header, 1, 1)       '## Reset Alignment
-            ReportPrinter.WriteTitle2(StringTable.GetString(1164158), 0, _header)                        '### Title Row
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(1164158), 0, _header)                        '### Title Row
 
             ReportPrinter.ApplyTabStops(R, _header)                                 '## COL HEADINGS RULER
             ReportPrinter.WriteCells("", 0, StringTable.GetString(953401), 0, StringTable.GetString(953401), 0, _header)

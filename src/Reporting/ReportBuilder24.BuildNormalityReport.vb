@@ -41,7 +41,7 @@ Partial Friend NotInheritable Class ReportBuilder24
 		ReportPrinter.ApplyTabStops(ruler, _header)
 		' Formatting is switched on for the heading rows and back off before the data rows.
 		ReportPrinter.ApplyFormatting(_header, 1, 1)
-		ReportPrinter.WriteTitle2(StringTable.GetString(597571), 0, _header)
+		ReportPrinter.WriteSectionTitle(StringTable.GetString(597571), 0, _header)
 		ReportPrinter.WriteCells("", 0, StringTable.GetString(804804), 0, "", 0, StringTable.GetString(800326), 0, _header)
 		ReportPrinter.WriteCells(StringTable.GetString(348075), 0, StringTable.GetString(899391), 0, StringTable.GetString(799954), 0, StringTable.GetString(1164498), 0, _header)
 		' The chosen alpha is appended to the decision column's heading.

@@ -69,7 +69,7 @@ Private Sub WriteFirstReportSection()
 			ReportPrinter.ApplyTabStops(Me._rulers(1), _header)
 			ReportPrinter.ApplyFormatting(_header, 1, 1)
 
-			ReportPrinter.WriteTitle2(s, 0, _header)
+			ReportPrinter.WriteSectionTitle(s, 0, _header)
 
 			ReportPrinter.ApplyTabStops(LabRuler, _header)
 			ReportPrinter.ApplyFormatting(_header, 1, 0)
@@ -181,7 +181,7 @@ Private Sub WriteSecondReportSection()
 			ReportPrinter.ApplyTabStops(Me._rulers(1), _header)
 			ReportPrinter.ApplyFormatting(_header, 1, 1)
 
-			ReportPrinter.WriteTitle2(StringTable.GetString(865430), 0, _header)
+			ReportPrinter.WriteSectionTitle(StringTable.GetString(865430), 0, _header)
 
 			ReportPrinter.ApplyTabStops(LabRuler, _header)
 

@@ -17,7 +17,7 @@ Namespace Reporting
                     ProgressReporter.DoEvents()
                     ReportPrinter.ApplyTabStops(_rulers(1), _header)
                     ReportPrinter.ApplyFormatting(_header, 1, 1)
-                    ReportPrinter.WriteTitle2(StringTable.GetString(867185), 0, _header)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(867185), 0, _header)
                     Call ReportPrinter.SetRulerSixTabStops(ruler, 7, 0.5R, 1.5R, 2.1R, 2.6R, 3.5R, 3.6R, 6.0R, 0, 1, 1, 1, 1, _
                                  0, 0)
                     ReportPrinter.ApplyTabStops(ruler, _header)
@@ -115,7 +115,7 @@ Namespace Reporting
             ReportPrinter.WriteTitleBlock(_header)
             ReportPrinter.ApplyTabStops(_rulers(1), _header)
             ReportPrinter.ApplyFormatting(_header, 1, 1)
-            ReportPrinter.WriteTitle2(TStr, 0, _header)
+            ReportPrinter.WriteSectionTitle(TStr, 0, _header)
             ReportPrinter.ApplyFormatting(_header, 0, 0)
             ReportPrinter.WriteBlankLine(_header)
             ReportPrinter.WriteCells(_modelResults.Mdl.VLab(_modelResults.YPos) & StringTable.GetString(512827), 0, _header)

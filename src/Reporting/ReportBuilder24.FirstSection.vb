@@ -35,7 +35,7 @@ Partial Friend NotInheritable Class ReportBuilder24
                 ReportPrinter.ApplyTabStops(_rulers(1), _header)
 
                 ReportPrinter.ApplyFormatting(_header, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(865479), 0, _header)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(865479), 0, _header)
                 ReportPrinter.WriteBlankLine(_header)
                 ReportPrinter.ApplyTabStops(NmuRuler, _header)
                 ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(863256), 0, _

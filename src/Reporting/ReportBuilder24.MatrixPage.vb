@@ -120,7 +120,7 @@ Partial NotInheritable Class ReportBuilder24
 		Call ReportPrinter.WriteTitleBlock(_header)
 		Call ReportPrinter.ApplyTabStops(_rulers(1), _header)
 		Call ReportPrinter.ApplyFormatting(_header, 1, 1)
-		Call ReportPrinter.WriteTitle2(Title, 0, _header)
+		Call ReportPrinter.WriteSectionTitle(Title, 0, _header)
 		Call ReportPrinter.WriteBlankLine(_header)
 		Call ReportPrinter.ApplyTabStops(XX, _header)
 		Call ReportPrinter.WriteCells(StringTable.GetString(929116), 0, StringTable.GetString(929187), 0, StringTable.GetString(929212), 0, StringTable.GetString(929305), 0, _header)

@@ -61,7 +61,7 @@ Namespace Reporting
                     ReportPrinter.WriteTitleBlock(_header)
                     ReportPrinter.ApplyTabStops(_rulers(1), _header)
                     ReportPrinter.ApplyFormatting(_header, 1, 1)
-                    ReportPrinter.WriteTitle2(StringTable.GetString(201097), 0, _header)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(201097), 0, _header)
                     ReportPrinter.ApplyTabStops(Ruler, _header)
                     ReportPrinter.WriteCells("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, _header)
                     ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(623777), 0, StringTable.GetString(204463), 0, StringTable.GetString(811639), 0, StringTable.GetString(81888), 0, StringTable.GetString(81903), 0, _header)

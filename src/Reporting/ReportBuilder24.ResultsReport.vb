@@ -175,7 +175,7 @@ Partial Friend NotInheritable Class ReportBuilder24
                 ReportPrinter.ApplyTabStops(_rulers(1), _header)
                 ReportPrinter.ApplyFormatting(_header, 1, 1)
 
-                ReportPrinter.WriteTitle2(StringTable.GetString(865318), 0, _header)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(865318), 0, _header)
                 ReportPrinter.ApplyTabStops(RTL, _header)
 
                 ReportPrinter.Invoke("", 0, StringTable.GetString(463147), 0, StringTable.GetString(650404), 0, "", 0, StringTable.GetString(863924), 0, _header)

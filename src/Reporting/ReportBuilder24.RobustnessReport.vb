@@ -62,7 +62,7 @@ Partial Friend NotInheritable Class ReportBuilder24
                 ReportPrinter.WriteTitleBlock(_header)
                 ReportPrinter.ApplyTabStops(_rulers(1), _header)
                 ReportPrinter.ApplyFormatting(_header, 1, 1)
-                ReportPrinter.WriteTitle2(TitleText, 0, _header)
+                ReportPrinter.WriteSectionTitle(TitleText, 0, _header)
 
                 ReportPrinter.WriteBlankLine(_header)
 
@@ -167,7 +167,7 @@ Partial Friend NotInheritable Class ReportBuilder24
                 ReportPrinter.WriteTitleBlock(_header)
                 ReportPrinter.ApplyTabStops(_rulers(1), _header)
                 ReportPrinter.ApplyFormatting(_header, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(1165183), 0, _header)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(1165183), 0, _header)
                 ReportPrinter.ApplyTabStops(RRule, _header)
                 ReportPrinter.WriteCells(StringTable.GetString(841897), 0, StringTable.GetString(841908), 0, StringTable.GetString(1165246), 0, _header)
 

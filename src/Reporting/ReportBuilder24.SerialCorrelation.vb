@@ -51,7 +51,7 @@ Partial Friend NotInheritable Class ReportBuilder24
         ReportPrinter.WriteTitleBlock(_header)
         ReportPrinter.ApplyFormatting(_header, 1, 1)
 
-        ReportPrinter.WriteTitle2(StringTable.GetString(1164581), 0, _header)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(1164581), 0, _header)
 
         ReportPrinter.ApplyTabStops(Ruler1, _header)
         ReportPrinter.Invoke("", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, _header)
@@ -78,7 +78,7 @@ Partial Friend NotInheritable Class ReportBuilder24
         ReportPrinter.ApplyFormatting(_header, 1, 1)
 
         _header.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(StringTable.GetString(953790), 0, _header)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(953790), 0, _header)
         ReportPrinter.WriteBlankLine(_header)
 
         ' When N exceeds MaxN, this exits before ModelInitializer.Initialize runs, so no

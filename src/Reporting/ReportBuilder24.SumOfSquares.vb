@@ -140,7 +140,7 @@ Namespace Reporting
                     ProgressReporter.DoEvents()
                     ReportPrinter.ApplyTabStops(_rulers(1), _header)
                     ReportPrinter.ApplyFormatting(_header, 1, 1)
-                    ReportPrinter.WriteTitle2(StringTable.GetString(867281), 0, _header)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(867281), 0, _header)
                     ReportPrinter.ApplyTabStops(ruler, _header)
 
                     ReportPrinter.WriteCells(StringTable.GetString(808514), 0, StringTable.GetString(808514), 0, StringTable.GetString(650404), 0, StringTable.GetString(650404), 0, _header)

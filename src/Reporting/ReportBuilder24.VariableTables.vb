@@ -53,7 +53,7 @@ Namespace Reporting
 						ReportPrinter.WriteTitleBlock(_header)
 						ReportPrinter.ApplyTabStops(_rulers(1), _header)
 						ReportPrinter.ApplyFormatting(_header, 1, 1)
-						ReportPrinter.WriteTitle2(StringTable.GetString(1163431), 0, _header)
+						ReportPrinter.WriteSectionTitle(StringTable.GetString(1163431), 0, _header)
 						' The column headings and data rows must come after this call so that they
 						' use Rule rather than the title's ruler.
 						ReportPrinter.ApplyTabStops(Rule, _header)
@@ -142,7 +142,7 @@ Namespace Reporting
 						ReportPrinter.WriteTitleBlock(_header)
 						ReportPrinter.ApplyTabStops(_rulers(1), _header)
 						ReportPrinter.ApplyFormatting(_header, 1, 1)
-						ReportPrinter.WriteTitle2(StringTable.GetString(865367), 0, _header)
+						ReportPrinter.WriteSectionTitle(StringTable.GetString(865367), 0, _header)
 						ReportPrinter.WriteBlankLine(_header)
 						ReportPrinter.ApplyTabStops(Rule, _header)
 

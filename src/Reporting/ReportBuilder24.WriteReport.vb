@@ -83,7 +83,7 @@ Partial Friend NotInheritable Class ReportBuilder24
                             ReportPrinter.WriteTitleBlock(_header)
                             ReportPrinter.ApplyTabStops(_rulers(1), _header)
                             ReportPrinter.ApplyFormatting(_header, 1, 1)
-                            ReportPrinter.WriteTitle2(StringTable.GetString(863587), 0, _header)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(863587), 0, _header)
                             ReportPrinter.WriteBlankLine(_header)
                             ' Seven stops 1.25 apart from 0.5 to 7; the second group of seven
                             ' values is passed as given.
@@ -118,7 +118,7 @@ Partial Friend NotInheritable Class ReportBuilder24
                             ReportPrinter.WriteTitleBlock(_header)
                             ReportPrinter.ApplyTabStops(_rulers(1), _header)
                             ReportPrinter.ApplyFormatting(_header, 1, 1)
-                            ReportPrinter.WriteTitle2(StringTable.GetString(863684), 0, _header)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(863684), 0, _header)
                             ReportPrinter.WriteBlankLine(_header)
                             ReportPrinter.SetRulerSixTabStops(Shading1, 7, 0.5, 1.75, 3, 4.25, 5.5, 6.75, 7, 0, 1, 1, 1, 1, 1, 1)
                             Call ReportPrinter.ApplyTabStops(Shading1, _header)
@@ -146,7 +146,7 @@ Partial Friend NotInheritable Class ReportBuilder24
                             ReportPrinter.WriteTitleBlock(_header)
                             ReportPrinter.ApplyTabStops(_rulers(1), _header)
                             ReportPrinter.ApplyFormatting(_header, 1, 1)
-                            ReportPrinter.WriteTitle2(StringTable.GetString(587485), 0, _header)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(587485), 0, _header)
                             ReportPrinter.SetRulerSixTabStops(Shading2, 7, 0.5, 1.75, 3, 4.25, 5.5, 6.75, 7, 0, 1, 1, 1, 1, 1, 1)
                             Call ReportPrinter.ApplyTabStops(Shading2, _header)
                             ReportPrinter.ApplyFormatting(_header, 1, 0)
@@ -185,7 +185,7 @@ Partial Friend NotInheritable Class ReportBuilder24
                             ReportPrinter.WriteTitleBlock(_header)
                             ReportPrinter.ApplyTabStops(_rulers(1), _header)
                             ReportPrinter.ApplyFormatting(_header, 1, 1)
-                            ReportPrinter.WriteTitle2(StringTable.GetString(643262), 0, _header)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(643262), 0, _header)
                             ReportPrinter.WriteBlankLine(_header)
                             ' Stops are 1 apart from 1.75 on, giving room for the seven columns of
                             ' this table.

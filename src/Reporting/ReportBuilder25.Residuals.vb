@@ -15,7 +15,7 @@ Partial Friend NotInheritable Class ReportBuilder25
 		ReportPrinter.ApplyFormatting(_cell, 1, 1)
 		_cell.FirstSectionTitle = 1
 
-		ReportPrinter.WriteTitle2(StringTable.GetString(1081523), 0, _cell)
+		ReportPrinter.WriteSectionTitle(StringTable.GetString(1081523), 0, _cell)
 
 		ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(844446), 0, "", 0, StringTable.GetString(804509), 0, _cell)
 

@@ -55,11 +55,11 @@ Partial Friend NotInheritable Class ReportBuilder25
 
                 Select Case _reportMode
                     Case Is = 0
-                        Call ReportPrinter.WriteTitle2(StringTable.GetString(812042), 0, _cell)
+                        Call ReportPrinter.WriteSectionTitle(StringTable.GetString(812042), 0, _cell)
                     Case Is = 1
-                        Call ReportPrinter.WriteTitle2(StringTable.GetString(1078230), 0, _cell)
+                        Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1078230), 0, _cell)
                     Case Else
-                        Call ReportPrinter.WriteTitle2(StringTable.GetString(1078279), 0, _cell)
+                        Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1078279), 0, _cell)
                 End Select
 
                 Call ReportPrinter.WriteBlankLine(_cell)

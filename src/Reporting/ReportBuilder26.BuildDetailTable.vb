@@ -105,7 +105,7 @@ Partial Friend NotInheritable Class ReportBuilder26
                 Call ReportPrinter.WriteTitleBlock(Me._reportDocument)
                 ReportPrinter.ApplyFormatting(Me._reportDocument, 1, 1)
                 Me._reportDocument.FirstSectionTitle = 1
-                Call ReportPrinter.WriteTitle2(s + Me._reportName, 0, Me._reportDocument)
+                Call ReportPrinter.WriteSectionTitle(s + Me._reportName, 0, Me._reportDocument)
                 Call ReportPrinter.WriteBlankLine(Me._reportDocument)
                 ReportPrinter.ApplyFormatting(Me._reportDocument, 1, 1)
                 ' Ruler 8 lays out the two-cell header row. Ruler 9 lays out the four-cell rows

@@ -85,7 +85,7 @@ Partial Friend NotInheritable Class ReportBuilder26
             End Select
 
 
-            ReportPrinter.WriteTitle2(temp & _reportName, 0, _reportDocument) : ReportPrinter.ApplyFormatting(_reportDocument, 0, 0)
+            ReportPrinter.WriteSectionTitle(temp & _reportName, 0, _reportDocument) : ReportPrinter.ApplyFormatting(_reportDocument, 0, 0)
 
 
             ' This test comes before the upper limit test. A Summary2 group with more than 25

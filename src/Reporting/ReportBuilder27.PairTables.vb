@@ -42,7 +42,7 @@ Partial Friend NotInheritable Class ReportBuilder27
 						Call ReportPrinter.ApplyTabStops(_rulers(1), Header)
 						Call ReportPrinter.ApplyFormatting(Header, 1, 1)
 
-						Call ReportPrinter.WriteTitle2((ReportTexts(40) & StringTable.GetString(50054) & _projectName), 0, Header)
+						Call ReportPrinter.WriteSectionTitle((ReportTexts(40) & StringTable.GetString(50054) & _projectName), 0, Header)
 
 						Call ReportPrinter.ApplyTabStops(_rulers(2), Header)
 

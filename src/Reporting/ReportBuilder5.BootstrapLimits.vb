@@ -238,7 +238,7 @@ Private Sub BuildReport()
             ReportPrinter.ApplyTabStops(_rulers(1), _header)
             ReportPrinter.ApplyFormatting(_header, 1, 1)
 
-            ReportPrinter.WriteTitle2(StringTable.GetString(865318), 0, _header)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(865318), 0, _header)
 
             ReportPrinter.WriteBlankLine(_header)
 

@@ -44,7 +44,7 @@ Partial Friend NotInheritable Class ReportBuilder5
 			Call ReportPrinter.WriteTitleBlock ( _header)
 			Call ReportPrinter.ApplyTabStops(_rulers(1),_header)
 			Call ReportPrinter.ApplyFormatting(_header,1,1)
-			Call ReportPrinter.WriteTitle2(StringTable.GetString(865479),0, _header )
+			Call ReportPrinter.WriteSectionTitle(StringTable.GetString(865479),0, _header )
 			Call ReportPrinter.WriteBlankLine( _header)
 			Call ReportPrinter.ApplyTabStops(ttl,_header)
 			Call ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(863256), 0, StringTable.GetString(863256), 0, StringTable.GetString(863256), 0, StringTable.GetString(853160), 0, StringTable.GetString(853160), 0, StringTable.GetString(853160), 0, _header)

@@ -73,7 +73,7 @@ Partial Friend NotInheritable Class ReportBuilder5
         ReportPrinter.WriteTitleBlock(_header)
         ReportPrinter.ApplyTabStops(_rulers(1), _header)
         ReportPrinter.ApplyFormatting(_header, 1, 1)
-        ReportPrinter.WriteTitle2(txt, 0, _header)
+        ReportPrinter.WriteSectionTitle(txt, 0, _header)
         ReportPrinter.ApplyFormatting(_header, 0, 0)
         ReportPrinter.WriteCells(StringTable.GetString(1081252), 0, _header)
         ReportPrinter.WriteCells(StringTable.GetString(1081462), 0, _header)
@@ -159,7 +159,7 @@ Partial Friend NotInheritable Class ReportBuilder5
                 ReportPrinter.ApplyFormatting(_header, 1, 1)
 
                 txt = StringTable.GetString(1165030)
-                ReportPrinter.WriteTitle2(txt, 0, _header)
+                ReportPrinter.WriteSectionTitle(txt, 0, _header)
                 ReportPrinter.WriteBlankLine(_header)
                 ' The column ruler replaces the title tab stops only after the titles are written.
                 ReportPrinter.ApplyTabStops(Ruler, _header)

@@ -31,7 +31,7 @@ Namespace Reporting
                         Call ReportPrinter.WriteTitleBlock(_header)
                         Call ReportPrinter.ApplyTabStops(_rulers(1), _header)
                         Call ReportPrinter.ApplyFormatting(_header, 1, 1)
-                        Call ReportPrinter.WriteTitle2(StringTable.GetString(865430), 0, _header)
+                        Call ReportPrinter.WriteSectionTitle(StringTable.GetString(865430), 0, _header)
                         Call ReportPrinter.ApplyTabStops(ruler, _header)
                         Call ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, "", 0, StringTable.GetString(1113277), 0, _header)
                         Call ReportPrinter.Invoke("", 0, StringTable.GetString(650404), 0, StringTable.GetString(838557), 0, StringTable.GetString(862744), 0, StringTable.GetString(899426), 0, StringTable.GetString(1165619), 0, _header)
@@ -204,7 +204,7 @@ Namespace Reporting
             Call ReportPrinter.WriteTitleBlock(_header)
             Call ReportPrinter.ApplyTabStops(_rulers(1), _header)
             Call ReportPrinter.ApplyFormatting(_header, 1, 1)
-            Call ReportPrinter.WriteTitle2(En, 0, _header)
+            Call ReportPrinter.WriteSectionTitle(En, 0, _header)
             Call ReportPrinter.WriteBlankLine(_header)
 
             Call ReportPrinter.ApplyTabStops(legendRuler, _header)

@@ -16,7 +16,7 @@ Partial Friend NotInheritable Class ReportBuilder5
 		ReportPrinter.WriteTitleBlock(_header)
 		ReportPrinter.ApplyTabStops(_rulers(1), _header)
 		ReportPrinter.ApplyFormatting(_header, 1, 1)
-		ReportPrinter.WriteTitle2(StringTable.GetString(655586), 0, _header)
+		ReportPrinter.WriteSectionTitle(StringTable.GetString(655586), 0, _header)
 		' The title is set with _rulers(1) tabs; the table switches to the locally built R0 only
 		' after it.
 		ReportPrinter.ApplyTabStops(R0, _header)
@@ -90,7 +90,7 @@ Partial Friend NotInheritable Class ReportBuilder5
 		ReportPrinter.WriteTitleBlock(_header)
 		ReportPrinter.ApplyTabStops(_rulers(1), _header)
 		ReportPrinter.ApplyFormatting(_header, 1, 1)
-		ReportPrinter.WriteTitle2(StringTable.GetString(1164158), 0, _header)
+		ReportPrinter.WriteSectionTitle(StringTable.GetString(1164158), 0, _header)
 		ReportPrinter.ApplyTabStops(R0, _header)
 		ReportPrinter.WriteCells("", 0, StringTable.GetString(953401), 0, StringTable.GetString(953401), 0, _header)
 		ReportPrinter.WriteCells("", 0, StringTable.GetString(642769), 0, StringTable.GetString(823008), 0, _header)

@@ -45,7 +45,7 @@ Namespace Reporting
 
             'Titles
             ReportPrinter.ApplyFormatting(_header, 1, 1)
-            ReportPrinter.WriteTitle2(StringTable.GetString(597571), 0, _header)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(597571), 0, _header)
             ReportPrinter.WriteCells("", 0, "", 0, "", 0, StringTable.GetString(800326), 0, _header)
             ReportPrinter.WriteCells(StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(770339), 0, _header)
             ' The decision heading embeds AlphaAssumptionsStr, so the column shows the chosen

@@ -104,7 +104,7 @@ Namespace Reporting
                                 ReportPrinter.ApplyTabStops(_rulers(1), _header)
 
                                 ReportPrinter.ApplyFormatting(_header, 1, 1)
-                                ReportPrinter.WriteTitle2(StringTable.GetString(756942), 0, _header)
+                                ReportPrinter.WriteSectionTitle(StringTable.GetString(756942), 0, _header)
                                 ReportPrinter.WriteBlankLine(_header)
 
                                 ' ruler1 is local and rebuilt each time the headings repeat, so
@@ -147,7 +147,7 @@ Namespace Reporting
                                 ReportPrinter.ApplyTabStops(_rulers(1), _header)
 
                                 ReportPrinter.ApplyFormatting(_header, 1, 1)
-                                ReportPrinter.WriteTitle2(StringTable.GetString(756942), 0, _header)
+                                ReportPrinter.WriteSectionTitle(StringTable.GetString(756942), 0, _header)
                                 ReportPrinter.WriteBlankLine(_header)
 
                                 ReportPrinter.SetRulerSixTabStops(ruler2, 7L, 0.5, 2.0, 3.25, 4.5, 5.75, 7.0, 7.2, 0, 1, 1, 1, 1, 1, 1)
@@ -186,7 +186,7 @@ Namespace Reporting
                                 ReportPrinter.ApplyTabStops(_rulers(1), _header)
 
                                 ReportPrinter.ApplyFormatting(_header, 1, 1)
-                                ReportPrinter.WriteTitle2(StringTable.GetString(1166338), 0, _header)
+                                ReportPrinter.WriteSectionTitle(StringTable.GetString(1166338), 0, _header)
 
                                 ReportPrinter.SetRulerSixTabStops(ruler3, 7L, 0.5, 2.0, 3.25, 4.5, 5.6, 7.0, 7.2, 0, 1, 1, 1, 1, 1, 1)
                                 ReportPrinter.ApplyTabStops(ruler3, _header)
@@ -240,7 +240,7 @@ Namespace Reporting
                                 ReportPrinter.ApplyTabStops(_rulers(1), _header)
 
                                 ReportPrinter.ApplyFormatting(_header, 1, 1)
-                                ReportPrinter.WriteTitle2(StringTable.GetString(643262), 0, _header)
+                                ReportPrinter.WriteSectionTitle(StringTable.GetString(643262), 0, _header)
                                 ReportPrinter.WriteBlankLine(_header)
 
                                 ReportPrinter.SetRulerSixTabStops(ruler4, 7L, 0.5, 1.75, 2.75, 3.75, 4.75, 5.75, 6.75, 0, 1, 1, 1, 1, 1, 1)

@@ -57,7 +57,7 @@ Partial Friend NotInheritable Class ReportBuilder5
 
         ReportPrinter.ApplyFormatting(_header, 1, 1)
 
-        ReportPrinter.WriteTitle2(StringTable.GetString(1164581), 0, _header) 'Serial Correlation Coefficients
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(1164581), 0, _header) 'Serial Correlation Coefficients
         ReportPrinter.WriteBlankLine(_header)
 
         ReportPrinter.ApplyTabStops(JR, _header)
@@ -88,7 +88,7 @@ Partial Friend NotInheritable Class ReportBuilder5
 
         ReportPrinter.ApplyFormatting(_header, 1, 1)
         _header.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(StringTable.GetString(769160), 0, _header) 'Durbin Watson test.
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(769160), 0, _header) 'Durbin Watson test.
         ReportPrinter.WriteBlankLine(_header)
 
         _model.DW.MaxN = ReportSettings.MaxRows_ 'Maximum number of rows to calculate

@@ -16,7 +16,7 @@ Partial Friend NotInheritable Class ReportBuilder5
             ProgressReporter.DoEvents()
             ReportPrinter.ApplyTabStops(_rulers(1), _header)
             ReportPrinter.ApplyFormatting(_header, 1, 1)
-            ReportPrinter.WriteTitle2(StringTable.GetString(867185), 0, _header)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(867185), 0, _header)
             ' This ruler sets the seven columns used by both header rows and every step row.
             ReportPrinter.SetRulerSixTabStops(_rulers(13), 7, 1 / 2, 3 / 2, 2.1, 2.6, 3.5, 3.6, 6, 0, 1, 1, 1, 1, 0, 0)
             ReportPrinter.ApplyTabStops(_rulers(13), _header)
@@ -125,7 +125,7 @@ Partial Friend NotInheritable Class ReportBuilder5
       ReportPrinter.WriteTitleBlock(_header)
       ReportPrinter.ApplyTabStops(_rulers(1), _header)
       ReportPrinter.ApplyFormatting(_header, 1, 1)
-      ReportPrinter.WriteTitle2(S1, 0, _header)
+      ReportPrinter.WriteSectionTitle(S1, 0, _header)
       ReportPrinter.WriteBlankLine(_header)
       ReportPrinter.WriteCells(StringTable.GetString(1166565) & _model.Mdl.VLab(_model.YPos) & StringTable.GetString(1166648), 0, _header)
       ReportPrinter.ApplyFormatting(_header, 0, 0)

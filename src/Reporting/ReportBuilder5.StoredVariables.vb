@@ -39,7 +39,7 @@ Namespace Reporting
 
                                 ReportPrinter.ApplyFormatting(_header, 1, 1)
 
-                                ReportPrinter.WriteTitle2(StringTable.GetString(582578), 0, _header)
+                                ReportPrinter.WriteSectionTitle(StringTable.GetString(582578), 0, _header)
                                 ReportPrinter.ApplyTabStops(PR, _header)
 
                                 ReportPrinter.WriteCells(StringTable.GetString(895647), 0, StringTable.GetString(519933), 0, StringTable.GetString(329283), 0, _header)

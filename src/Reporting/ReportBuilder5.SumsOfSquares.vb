@@ -47,7 +47,7 @@ Partial Friend NotInheritable Class ReportBuilder5
           ReportPrinter.WriteTitleBlock(_header)
           ReportPrinter.ApplyTabStops(_rulers(1), _header)
           ReportPrinter.ApplyFormatting(_header, 1, 1)
-          ReportPrinter.WriteTitle2(StringTable.GetString(1163431), 0, _header)
+          ReportPrinter.WriteSectionTitle(StringTable.GetString(1163431), 0, _header)
           ReportPrinter.ApplyTabStops(FieldsV, _header)
           ReportPrinter.Invoke(StringTable.GetString(1163450), 0, StringTable.GetString(340985), 0, _
            StringTable.GetString(1163477), 0, StringTable.GetString(50054), 0, "", 0, "", 0, _header)
@@ -134,7 +134,7 @@ Partial Friend NotInheritable Class ReportBuilder5
              ReportPrinter.WriteTitleBlock(_header)
              ReportPrinter.ApplyTabStops(_rulers(1), _header)
              ReportPrinter.ApplyFormatting(_header, 1, 1)
-             ReportPrinter.WriteTitle2(StringTable.GetString(865367), 0, _header)
+             ReportPrinter.WriteSectionTitle(StringTable.GetString(865367), 0, _header)
             ReportPrinter.WriteBlankLine(_header)
             ReportPrinter.ApplyTabStops(FieldsV, _header)
             ReportPrinter.Invoke("", 0, StringTable.GetString(821234), 0, StringTable.GetString(821283), 0, _

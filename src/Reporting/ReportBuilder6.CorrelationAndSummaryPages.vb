@@ -180,7 +180,7 @@ Partial Friend NotInheritable Class ReportBuilder6
 
                     Call ReportPrinter.ApplyFormatting(_header, 1, 1)
 
-                    Call ReportPrinter.WriteTitle2(StringTable.GetString(865220), 0, _header)
+                    Call ReportPrinter.WriteSectionTitle(StringTable.GetString(865220), 0, _header)
                     Call ReportPrinter.ApplyTabStops(_rulers(12), _header)
 
                     Call ReportPrinter.WriteCells(StringTable.GetString(808514), 0, StringTable.GetString(808514), 0, StringTable.GetString(647241), 0, StringTable.GetString(647241), 0, _header)

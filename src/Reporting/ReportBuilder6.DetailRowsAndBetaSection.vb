@@ -22,7 +22,7 @@ Namespace Reporting
                     ProgressReporter.DoEvents()
                     ReportPrinter.ApplyTabStops(_rulers(1), _header)
                     ReportPrinter.ApplyFormatting(_header, 1, 1)
-                    ReportPrinter.WriteTitle2(StringTable.GetString(865157), 0, _header)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(865157), 0, _header)
                     ReportPrinter.ApplyTabStops(_rulers(13), _header)
                     ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(808561), 0, StringTable.GetString(808561), 0, "", 0, StringTable.GetString(799489), 0, StringTable.GetString(799489), 0, _header)
                     ReportPrinter.WriteRow(StringTable.GetString(803426), 0, StringTable.GetString(830424), 0, StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, StringTable.GetString(836215), 0, StringTable.GetString(830499), 0, StringTable.GetString(830514), 0, _header)

@@ -25,7 +25,7 @@ Partial Friend NotInheritable Class ReportBuilder6
 
         ReportPrinter.ApplyFormatting(_header, 1, 1)
         _header.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(StringTable.GetString(953790), 0, _header)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(953790), 0, _header)
         _regressionModel.DW.MaxN = ReportSettings.MaxDurbinWatsonRows
 
         ' When N exceeds the configured row limit, only an explanation with N is written and the

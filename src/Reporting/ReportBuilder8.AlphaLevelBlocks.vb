@@ -153,7 +153,7 @@ Partial Friend NotInheritable Class ReportBuilder8
       ' Formatting 1, 1 applies only to the title. It is set back to 0, 0 after the column
       ' headings so the detail rows are written plain.
       Call ReportPrinter.ApplyFormatting(_document, 1, 1)
-      Call ReportPrinter.WriteTitle2(StringTable.GetString(858569), 0, _document)
+      Call ReportPrinter.WriteSectionTitle(StringTable.GetString(858569), 0, _document)
       Call ReportPrinter.WriteBlankLine(_document)
       Call ReportPrinter.ApplyTabStops(_rulers(15), _document)
       Call ReportPrinter.WriteCells(StringTable.GetString(929116), 0, StringTable.GetString(929187), 0, StringTable.GetString(929212), 0, StringTable.GetString(929305), 0, _document)

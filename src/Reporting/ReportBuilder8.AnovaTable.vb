@@ -19,7 +19,7 @@ Partial Friend NotInheritable Class ReportBuilder8
         ReportPrinter.ApplyTabStops(_rulers(1), _document)
         ReportPrinter.ApplyFormatting(_document, 1, 1)
         _document.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(StringTable.GetString(847101), 0, _document)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(847101), 0, _document)
         ' The section entry is added before the table is written.
         ReportPrinter.AddSectionEntry(2, 2, _sectionCount, _sectionLists)
         ReportPrinter.ApplyTabStops(_rulers(8), _document)

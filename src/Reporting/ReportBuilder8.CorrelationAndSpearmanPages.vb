@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class ReportBuilder8
 
             ReportPrinter.ApplyFormatting(_document, 1, 1)
 
-            ReportPrinter.WriteTitle2(StringTable.GetString(956577), 0, _document)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(956577), 0, _document)
 
             ' Formatting goes back to 0, 0 after the title so that the mode line is written plain.
             ReportPrinter.ApplyFormatting(_document, 0, 0)
@@ -167,7 +167,7 @@ Partial Friend NotInheritable Class ReportBuilder8
 
             ReportPrinter.ApplyFormatting(_document, 1, 1)
 
-            ReportPrinter.WriteTitle2(StringTable.GetString(956975), 0, _document)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(956975), 0, _document)
 
             ReportPrinter.ApplyFormatting(_document, 0, 0)
 

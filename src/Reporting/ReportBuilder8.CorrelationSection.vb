@@ -27,7 +27,7 @@ Partial Friend NotInheritable Class ReportBuilder8
             ReportPrinter.ApplyTabStops(_rulers(1), _document)
             ReportPrinter.ApplyFormatting(_document, 1, 1)
             'Row 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(857310), 0, _document)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(857310), 0, _document)
             ' Ruler 12 sets the column stops that every header and data row below relies on.
             ReportPrinter.ApplyTabStops(_rulers(12), _document)
             'Row 2

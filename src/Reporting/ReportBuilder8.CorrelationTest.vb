@@ -21,7 +21,7 @@ Namespace Reporting
                 Call ReportPrinter.WriteTitleBlock(_document)
                 Call ReportPrinter.ApplyTabStops(_rulers(1), _document)
                 Call ReportPrinter.ApplyFormatting(_document, 1, 1)
-                Call ReportPrinter.WriteTitle2(StringTable.GetString(957417), 0, _document)
+                Call ReportPrinter.WriteSectionTitle(StringTable.GetString(957417), 0, _document)
                 Call ReportPrinter.ApplyFormatting(_document, 0, 0)
 
                 If IsCompact = 0 Then

@@ -22,7 +22,7 @@ Partial Friend NotInheritable Class ReportBuilder8
 
 		ReportPrinter.ApplyFormatting(_document, 1, 1)
 		_document.FirstSectionTitle = 1
-		ReportPrinter.WriteTitle2(StringTable.GetString(642623), 0, _document)
+		ReportPrinter.WriteSectionTitle(StringTable.GetString(642623), 0, _document)
 
 		'First Section
 		ReportPrinter.AddSectionEntry(55, 55, _sectionCount, _sectionLists)
@@ -64,7 +64,7 @@ Partial Friend NotInheritable Class ReportBuilder8
 		'Second Section
 		ReportPrinter.ApplyFormatting(_document, 1, 1)
 		_document.FirstSectionTitle = 1
-		ReportPrinter.WriteTitle2(StringTable.GetString(953525), 0, _document)
+		ReportPrinter.WriteSectionTitle(StringTable.GetString(953525), 0, _document)
 
 		ReportPrinter.ApplyTabStops(_rulers(14), _document)
 

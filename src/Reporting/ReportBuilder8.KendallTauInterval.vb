@@ -14,7 +14,7 @@ Namespace Reporting
                 ReportPrinter.WriteTitleBlock(_document)
                 ReportPrinter.ApplyTabStops(_rulers(1), _document)
                 ReportPrinter.ApplyFormatting(_document, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(957283), 0, _document)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(957283), 0, _document)
                 ReportPrinter.ApplyFormatting(_document, 0, 0)
                 Select Case Mode
                     Case 0

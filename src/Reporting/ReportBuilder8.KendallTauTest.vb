@@ -17,7 +17,7 @@ Namespace Reporting
                 ReportPrinter.WriteTitleBlock(_document)
                 ReportPrinter.ApplyTabStops(_rulers(1), _document)
                 ReportPrinter.ApplyFormatting(_document, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(957821), 0, _document)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(957821), 0, _document)
                 ReportPrinter.ApplyFormatting(_document, 0, 0)
                 If IsCompact = 0 Then
                     ReportPrinter.WriteCells(StringTable.GetString(957482), 0, _document)

@@ -18,7 +18,7 @@ Partial Friend NotInheritable Class ReportBuilder8
         ReportPrinter.ApplyFormatting(_document, 1, 1)
         _document.FirstSectionTitle = 1
 
-        ReportPrinter.WriteTitle2(StringTable.GetString(864206), 0, _document)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(864206), 0, _document)
 
         ' ----- Rows ----
 
@@ -86,7 +86,7 @@ Partial Friend NotInheritable Class ReportBuilder8
 
         _document.FirstSectionTitle = 1
 
-        ReportPrinter.WriteTitle2(StringTable.GetString(953790), 0, _document)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(953790), 0, _document)
 
         _regression.DW.MaxN = ReportSettings.DurbinWatsonMaxN
 

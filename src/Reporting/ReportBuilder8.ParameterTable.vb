@@ -26,7 +26,7 @@ Partial Friend NotInheritable Class ReportBuilder8
             ReportPrinter.WriteTitleBlock(_document)
             ReportPrinter.ApplyTabStops(_rulers(1), _document)
             ReportPrinter.ApplyFormatting(_document, 1, 1)
-            ReportPrinter.WriteTitle2(StringTable.GetString(955228), 0, _document)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(955228), 0, _document)
             ReportPrinter.ApplyTabStops(_rulers(12), _document)
             ReportPrinter.WriteCells("", 0, StringTable.GetString(387269), 0, StringTable.GetString(953647), 0, _document)
             ReportPrinter.WriteCells(StringTable.GetString(796405), 0, StringTable.GetString(955287), 0, StringTable.GetString(955296), 0, _document)

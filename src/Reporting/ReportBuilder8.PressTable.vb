@@ -14,7 +14,7 @@ Namespace Reporting
 			ReportPrinter.ApplyTabStops(_rulers(1), _document)
 			ReportPrinter.ApplyFormatting(_document, 1, 1)
 			_document.FirstSectionTitle = 1
-			ReportPrinter.WriteTitle2(StringTable.GetString(857377), 0, _document)
+			ReportPrinter.WriteSectionTitle(StringTable.GetString(857377), 0, _document)
 			ReportPrinter.AddSectionEntry(9, 9, _sectionCount, _sectionLists)
 			ReportPrinter.ApplyTabStops(_rulers(4), _document)
 			ReportPrinter.ApplyFormatting(_document, 1, 1)

@@ -22,7 +22,7 @@ Partial Friend NotInheritable Class ReportBuilder8
         ReportPrinter.WriteTitleBlock(_document)
         ReportPrinter.ApplyFormatting(_document, 1, 1)
         _document.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(StringTable.GetString(800339), 0, _document)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(800339), 0, _document)
 
         ReportPrinter.AddSectionEntry(10, 10, _sectionCount, _sectionLists)
         ReportPrinter.ApplyTabStops(_rulers(2), _document)

@@ -20,7 +20,7 @@ Friend NotInheritable Partial Class ReportBuilder8
             Call ReportPrinter.ApplyTabStops(_rulers(1), _document)
             Call ReportPrinter.ApplyFormatting(_document, 1, 1)
 
-            Call ReportPrinter.WriteTitle2(StringTable.GetString(957651), 0, _document)
+            Call ReportPrinter.WriteSectionTitle(StringTable.GetString(957651), 0, _document)
 
             Call ReportPrinter.ApplyFormatting(_document, 0, 0)
 

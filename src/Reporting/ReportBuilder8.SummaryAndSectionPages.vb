@@ -14,7 +14,7 @@ Namespace Reporting
             Call ReportPrinter.ApplyTabStops(_rulers(1), _document) 'Copy Title Line To All Rulers
             Call ReportPrinter.ApplyFormatting(_document, 1, 1)
             _document.FirstSectionTitle = 1
-            Call ReportPrinter.WriteTitle2(StringTable.GetString(857271), 0, _document)
+            Call ReportPrinter.WriteSectionTitle(StringTable.GetString(857271), 0, _document)
             Call ReportPrinter.WriteBlankLine(_document)
             Call ReportPrinter.ApplyTabStops(_rulers(13), _document) 'Copy Info To Title 2 Ruler
             ' Date,Scenario,Page No 7
@@ -89,7 +89,7 @@ Namespace Reporting
             Call ReportPrinter.ApplyTabStops(_rulers(1), _document) 'Copy Title Line To All Rulers
             Call ReportPrinter.ApplyFormatting(_document, 1, 1)
             _document.FirstSectionTitle = 1
-            Call ReportPrinter.WriteTitle2(StringTable.GetString(955183), 0, _document)
+            Call ReportPrinter.WriteSectionTitle(StringTable.GetString(955183), 0, _document)
             Call ReportPrinter.ApplyTabStops(_rulers(25), _document) 'Copy Info To Section Ruler
 
             ' No subtitles

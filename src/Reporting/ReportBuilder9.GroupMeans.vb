@@ -27,7 +27,7 @@ Partial Friend NotInheritable Class ReportBuilder9
                     ReportPrinter.WriteTitleBlock(CurrentHeight)
                     ReportPrinter.ApplyTabStops(Rulers(6), CurrentHeight)
                     ReportPrinter.ApplyFormatting(CurrentHeight, 1, 1)
-                    ReportPrinter.WriteTitle2(StringTable.GetString(847101), 0, CurrentHeight)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(847101), 0, CurrentHeight)
                     ReportPrinter.AddSectionEntry(89, 12, Number74, SectionLists)
                     ReportPrinter.ApplyFormatting(CurrentHeight, 1, 0)
                     ReportPrinter.Invoke(Labels06(20), 0, "", 0, Labels06(78), 0, Labels06(80), 0, "", 0, Labels06(28), 0, CurrentHeight)

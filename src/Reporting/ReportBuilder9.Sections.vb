@@ -100,7 +100,7 @@ Partial Friend NotInheritable Class ReportBuilder9
         ReportPrinter.ApplyTabStops(Rulers(1), CurrentHeight)
         ReportPrinter.ApplyFormatting(CurrentHeight, 1, 1)
         CurrentHeight.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(Labels06(5), 0, CurrentHeight)
+        ReportPrinter.WriteSectionTitle(Labels06(5), 0, CurrentHeight)
         ReportPrinter.AddSectionEntry(5, 5, Number74, SectionLists)
         ReportPrinter.ApplyFormatting(CurrentHeight, 0, 0)
         ReportPrinter.ApplyTabStops(Rulers(2), CurrentHeight)
@@ -125,7 +125,7 @@ Partial Friend NotInheritable Class ReportBuilder9
         ReportPrinter.ApplyTabStops(Rulers(8), CurrentHeight)
         ReportPrinter.ApplyFormatting(CurrentHeight, 1, 1)
         CurrentHeight.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(Labels06(4), 0, CurrentHeight)
+        ReportPrinter.WriteSectionTitle(Labels06(4), 0, CurrentHeight)
         ReportPrinter.AddSectionEntry(4, 4, Number74, SectionLists)
         ReportPrinter.Invoke(Labels06(30), 0, StringTable.GetString(416322) & CStr(100 * (1 - Real30)) & StringTable.GetString(29085), 0, StringTable.GetString(670495), 0, StringTable.GetString(416393) & CStr(100 * (1 - Real30)) & StringTable.GetString(29085), 0, StringTable.GetString(804509), 0, CurrentHeight)
         ReportPrinter.ApplyFormatting(CurrentHeight, 0, 0)

@@ -13,7 +13,7 @@ Namespace Reporting
             ReportPrinter.ApplyTabStops(Rulers(8), CurrentHeight)
             ReportPrinter.ApplyFormatting(CurrentHeight, 1, 1)
             CurrentHeight.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(Labels06(2), 0, CurrentHeight)
+            ReportPrinter.WriteSectionTitle(Labels06(2), 0, CurrentHeight)
             ReportPrinter.AddSectionEntry(2, 2, Number74, SectionLists)
             ReportPrinter.ApplyFormatting(CurrentHeight, 1, 0)
 

@@ -41,7 +41,7 @@ Partial Friend NotInheritable Class ReportBuilder9
                     ReportPrinter.WriteTitleBlock(CurrentHeight)
                     ReportPrinter.ApplyTabStops(Rulers(4), CurrentHeight)
                     ReportPrinter.ApplyFormatting(CurrentHeight, 1, 1)
-                    ReportPrinter.WriteTitle2(StringTable.GetString(846975), 0, CurrentHeight)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(846975), 0, CurrentHeight)
                     ReportPrinter.AddSectionEntry(82, 8, Number74, SectionLists)
                     ReportPrinter.ApplyFormatting(CurrentHeight, 1, 0)
                     ' The confidence labels show 100 * (1 - Real30). For example, a Real30 of 0.05
@@ -171,7 +171,7 @@ Partial Friend NotInheritable Class ReportBuilder9
         ReportPrinter.WriteTitleBlock(CurrentHeight)
         ReportPrinter.ApplyTabStops(Rulers(7), CurrentHeight)
         ReportPrinter.ApplyFormatting(CurrentHeight, 1, 1)
-        ReportPrinter.WriteTitle2(Labels06(14), 0, CurrentHeight)
+        ReportPrinter.WriteSectionTitle(Labels06(14), 0, CurrentHeight)
         ReportPrinter.AddSectionEntry(88, 14, Number74, SectionLists)
         ReportPrinter.ApplyFormatting(CurrentHeight, 1, 0)
         ReportPrinter.WriteCells("", 0, "", 0, "", 0, Labels06(34), 0, CurrentHeight)

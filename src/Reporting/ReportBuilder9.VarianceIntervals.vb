@@ -15,7 +15,7 @@ Partial Friend NotInheritable Class ReportBuilder9
 		ReportPrinter.ApplyTabStops(Rulers(8), CurrentHeight)
 		ReportPrinter.ApplyFormatting(CurrentHeight, 1, 1)
 		CurrentHeight.FirstSectionTitle = 1
-		ReportPrinter.WriteTitle2(Labels06(6), 0, CurrentHeight)
+		ReportPrinter.WriteSectionTitle(Labels06(6), 0, CurrentHeight)
 		ReportPrinter.AddSectionEntry(6, 6, Number74, SectionLists)
 		ReportPrinter.ApplyFormatting(CurrentHeight, 1, 0)
 		' 100 * (1 - Real30) gives the level shown in the heading. For example, Real30 = 0.05

@@ -18,7 +18,7 @@ Partial Friend NotInheritable Class ReportBuilder9
             1,
             1)
         CurrentHeight.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(StringTable.GetString(846830), 0, CurrentHeight)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(846830), 0, CurrentHeight)
 
         ReportPrinter.AddSectionEntry(3, 3, Number74, SectionLists)
         If Number117 = 0 Then

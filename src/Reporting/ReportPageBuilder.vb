@@ -241,7 +241,7 @@ LblErreur:
         ReportPrinter.ApplyFormatting(ReportSection, 1, 1)
         ReportPrinter.ApplyTabStops(StyleSlots(4), ReportSection)
         ReportSection.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(StringTable.GetString(1017473), 0, ReportSection)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(1017473), 0, ReportSection)
         ReportPrinter.WriteBlankLine(ReportSection)
         ReportPrinter.WriteCells(StringTable.GetString(411654), 0, "", 0, StringTable.GetString(677525), 0, ReportSection)
         ReportPrinter.WriteBlankLine(ReportSection)
@@ -291,7 +291,7 @@ LblErreur:
         ReportPrinter.ApplyFormatting(ReportSection, 1, 1)
         ReportPrinter.ApplyTabStops(StyleSlots(4), ReportSection)
         ReportSection.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(StringTable.GetString(1017592), 0, ReportSection)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(1017592), 0, ReportSection)
         ReportPrinter.WriteBlankLine(ReportSection)
         ReportPrinter.WriteCells(StringTable.GetString(677560), 0, StringTable.GetString(677591), 0, ReportSection)
         ReportPrinter.WriteBlankLine(ReportSection)
@@ -338,7 +338,7 @@ LblErreur:
         ReportPrinter.ApplyTabStops(StyleSlots(1), ReportSection)
         ReportPrinter.ApplyFormatting(ReportSection, 1, 1)
         ReportSection.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(RegressionData.MeanLabel & StringTable.GetString(1017669), 0, ReportSection)
+        ReportPrinter.WriteSectionTitle(RegressionData.MeanLabel & StringTable.GetString(1017669), 0, ReportSection)
         ReportPrinter.ApplyTabStops(StyleSlots(3), ReportSection)
         ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(84070) & RegressionData.cv1, 0, StringTable.GetString(84133) & RegressionData.cv1, 0, ReportSection)
         ReportPrinter.Invoke(StringTable.GetString(340278), 0, StringTable.GetString(348075), 0, StringTable.GetString(340963), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, ReportSection)
@@ -406,9 +406,9 @@ LblErreur:
         ReportPrinter.ApplyFormatting(ReportSection, 1, 1)
         ReportSection.FirstSectionTitle = 1
         If RegressionData.HypoType = 0 Then
-            ReportPrinter.WriteTitle2(StringTable.GetString(1017724), 0, ReportSection)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(1017724), 0, ReportSection)
         Else
-            ReportPrinter.WriteTitle2(StringTable.GetString(1017827), 0, ReportSection)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(1017827), 0, ReportSection)
         End If
         ReportPrinter.ApplyTabStops(StyleSlots(13), ReportSection)
         ReportPrinter.WriteCells(StringTable.GetString(1017930), 0, "", 0, StringTable.GetString(84070) & RegressionData.cv1, 0, StringTable.GetString(84133) & RegressionData.cv1, 0, ReportSection)
@@ -449,7 +449,7 @@ LblErreur:
         ReportPrinter.ApplyTabStops(StyleSlots(6), ReportSection)
         ReportPrinter.ApplyFormatting(ReportSection, 1, 1)
         ReportSection.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(StringTable.GetString(1018041) & RegressionData.MeanLabel & StringTable.GetString(808044), 0, ReportSection)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(1018041) & RegressionData.MeanLabel & StringTable.GetString(808044), 0, ReportSection)
         ReportPrinter.Invoke("", 0, "", 0, StringTable.GetString(958769), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(922868), 0, ReportSection)
         ReportPrinter.Invoke(StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, StringTable.GetString(797620), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(1013301) & RegressionData.ProbLabelPrefix, 0, ReportSection)
         ReportPrinter.Invoke(StringTable.GetString(437238), 0, StringTable.GetString(1018088), 0, StringTable.GetString(1018099), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(799963), 0, ReportSection)
@@ -495,7 +495,7 @@ LblErreur:
 
         ReportPrinter.ApplyFormatting(ReportSection, 1, 1)
         ReportSection.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(StringTable.GetString(1018299), 0, ReportSection)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(1018299), 0, ReportSection)
         ReportPrinter.ApplyTabStops(StyleSlots(12), ReportSection)
         ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, "", 0, "", 0, StringTable.GetString(796544), 0, ReportSection)
         ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, "", 0, "", 0, StringTable.GetString(1013252), 0, ReportSection)
@@ -547,7 +547,7 @@ LblErreur:
 
         ReportPrinter.ApplyFormatting(ReportSection, 1, 1)
         ReportSection.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(StringTable.GetString(1018342) & RegressionData.MeanLabel & StringTable.GetString(1018379), 0, ReportSection)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(1018342) & RegressionData.MeanLabel & StringTable.GetString(1018379), 0, ReportSection)
         ReportPrinter.ApplyTabStops(StyleSlots(12), ReportSection)
         ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, "", 0, "", 0, StringTable.GetString(796544), 0, ReportSection)
         ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, "", 0, "", 0, StringTable.GetString(1013252), 0, ReportSection)

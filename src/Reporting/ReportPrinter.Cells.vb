@@ -224,10 +224,10 @@ Partial Module ReportPrinter
 		' the caller sees the change.
 		state.FirstSectionTitle = 0
 	End Sub
-	Sub WriteTitle2(title As Object, width As Integer, ByRef state As ReportTypes.HeType)
-		WriteTitle2(title, "", width, state)
+	Sub WriteSectionTitle(title As Object, width As Integer, ByRef state As ReportTypes.HeType)
+		WriteSectionTitle(title, "", width, state)
 	End Sub
-	Sub WriteTitle2(title As Object, note As String, width As Integer, ByRef state As ReportTypes.HeType)
+	Sub WriteSectionTitle(title As Object, note As String, width As Integer, ByRef state As ReportTypes.HeType)
 		Dim values(1) As Object
 		values(1) = title
 		Dim suffix As String, text As String = CStr(title)
@@ -247,8 +247,8 @@ Partial Module ReportPrinter
 	End Sub
 	Sub WriteSectionHeader(title As Object, note As String, width As Integer, ByRef state As ReportTypes.HeType)
 		' "(Cont.)" is added whenever FirstSectionTitle is 0, which every WriteSection and
-		' WriteTitle2 call leaves it at.
-		WriteTitle2(title & If(state.FirstSectionTitle <> 0, "", "(Cont.)"), note, width, state)
+		' WriteSectionTitle call leaves it at.
+		WriteSectionTitle(title & If(state.FirstSectionTitle <> 0, "", "(Cont.)"), note, width, state)
 	End Sub
 	''' <summary>
 	''' Arrays here are 1-based, and element 0 stays unused. Overloads taking CellKind go to

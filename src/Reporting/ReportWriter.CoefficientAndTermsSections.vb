@@ -25,7 +25,7 @@ Partial Friend NotInheritable Class ReportWriter
 				ReportPrinter.ApplyTabStops(_rulers(1), Header)
 
 				ReportPrinter.ApplyFormatting(Header, 1, 1)
-				ReportPrinter.WriteTitle2(StringTable.GetString(1072424), 0, Header)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(1072424), 0, Header)
 
 				ReportPrinter.ApplyTabStops(_rulers(5), Header)
 
@@ -128,7 +128,7 @@ Partial Friend NotInheritable Class ReportWriter
 		ReportPrinter.ApplyTabStops(_rulers(13), Header)
 
 		ReportPrinter.ApplyFormatting(Header, 1, 1)
-		ReportPrinter.WriteTitle2(StringTable.GetString(654051), 0, Header)
+		ReportPrinter.WriteSectionTitle(StringTable.GetString(654051), 0, Header)
 
 		ReportPrinter.ApplyFormatting(Header, 1, 1)
 		ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(959378), 0, "", 0, "", 0, Header)

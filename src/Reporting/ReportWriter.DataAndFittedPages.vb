@@ -25,7 +25,7 @@ Namespace Reporting
 					ReportPrinter.WriteTitleBlock(Header)
 					ReportPrinter.ApplyTabStops(_rulers(9), Header)
 					ReportPrinter.ApplyFormatting(Header, 1, 1)
-					ReportPrinter.WriteTitle2(StringTable.GetString(680452), 0, Header)
+					ReportPrinter.WriteSectionTitle(StringTable.GetString(680452), 0, Header)
 
 					ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, StringTable.GetString(416322) & _model.Method & StringTable.GetString(29085), 0, StringTable.GetString(416393) & _model.Method & StringTable.GetString(29085), 0, Header)
 					ReportPrinter.WriteRow("", 0, _model.Label2, 0, StringTable.GetString(568862), 0, StringTable.GetString(128886), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, _model.Caption, 0, Header)
@@ -107,7 +107,7 @@ Namespace Reporting
 					ReportPrinter.WriteTitleBlock(Header)
 					ReportPrinter.ApplyTabStops(_rulers(9), Header)
 					ReportPrinter.ApplyFormatting(Header, 1, 1)
-					ReportPrinter.WriteTitle2(StringTable.GetString(1072047) & ValueFormatter.FormatValue(_model.Margin2, _formatStrings(7)), 0, Header)
+					ReportPrinter.WriteSectionTitle(StringTable.GetString(1072047) & ValueFormatter.FormatValue(_model.Margin2, _formatStrings(7)), 0, Header)
 					ReportPrinter.WriteBlankLine(Header)
 
 					ReportPrinter.WriteRow("", 0, StringTable.GetString(180489), 0, StringTable.GetString(1072114), 0, StringTable.GetString(1072114), 0, StringTable.GetString(1072114), 0, StringTable.GetString(1072114), 0, StringTable.GetString(1072114), 0, Header)

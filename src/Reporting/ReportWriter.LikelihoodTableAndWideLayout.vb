@@ -25,7 +25,7 @@ Namespace Reporting
             Call ReportPrinter.ApplyFormatting(Header, 1, 1)
             Header.FirstSectionTitle = 1
 
-            Call ReportPrinter.WriteTitle2(StringTable.GetString(601858), 0, Header)
+            Call ReportPrinter.WriteSectionTitle(StringTable.GetString(601858), 0, Header)
 
             Call ReportPrinter.WriteBlankLine(Header)
 
@@ -95,7 +95,7 @@ Namespace Reporting
             Call ReportPrinter.ApplyFormatting(Header, 1, 1)
             Header.FirstSectionTitle = 1
 
-            Call ReportPrinter.WriteTitle2(StringTable.GetString(654016), 0, Header)
+            Call ReportPrinter.WriteSectionTitle(StringTable.GetString(654016), 0, Header)
 
             Call ReportPrinter.ApplyTabStops(_rulers(7), Header)
 

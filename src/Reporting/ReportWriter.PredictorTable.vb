@@ -18,7 +18,7 @@ Namespace Reporting
 
                     Call ReportPrinter.ApplyTabStops(_rulers(1), Header)
                     Call ReportPrinter.ApplyFormatting(Header, 1, 1)
-                    Call ReportPrinter.WriteTitle2(StringTable.GetString(584027), 0, Header)
+                    Call ReportPrinter.WriteSectionTitle(StringTable.GetString(584027), 0, Header)
                     Call ReportPrinter.WriteBlankLine(Header)
                     Call ReportPrinter.ApplyTabStops(_rulers(3), Header)
                     Call ReportPrinter.WriteRow("", 0, StringTable.GetString(201726), 0,

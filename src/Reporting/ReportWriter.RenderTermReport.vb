@@ -27,7 +27,7 @@ Partial Friend NotInheritable Class ReportWriter
                 ReportPrinter.WriteTitleBlock(Header)
                 ReportPrinter.ApplyTabStops(_rulers(14), Header)
                 ReportPrinter.ApplyFormatting(Header, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(867053), 0, Header)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(867053), 0, Header)
                 ReportPrinter.ApplyFormatting(Header, 1, 1)
                 ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(1113277), 0, StringTable.GetString(959441), 0, StringTable.GetString(959441), 0, Header)
                 ReportPrinter.Invoke(StringTable.GetString(950907), 0, "", 0, StringTable.GetString(843027), 0, StringTable.GetString(1087155), 0, StringTable.GetString(953401), 0, StringTable.GetString(953401), 0, Header)

@@ -13,7 +13,7 @@ Namespace Reporting
             ReportPrinter.ApplyTabStops(_rulers(1), Header)
             ReportPrinter.ApplyFormatting(Header, 1, 1)
             Header.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(676010), 0, Header)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(676010), 0, Header)
             ReportPrinter.AddSectionEntry(16, 16, _sectionCount, _sections)
 
             ReportPrinter.ApplyTabStops(_rulers(11), Header)
@@ -73,7 +73,7 @@ Namespace Reporting
             ReportPrinter.ApplyTabStops(_rulers(1), Header)
             ReportPrinter.ApplyFormatting(Header, 1, 1)
             Header.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(576077), 0, Header)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(576077), 0, Header)
             ReportPrinter.AddSectionEntry(11, 11, _sectionCount, _sections)
 
             ReportPrinter.ApplyTabStops(_rulers(6), Header)

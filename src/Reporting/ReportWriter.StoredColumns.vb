@@ -47,7 +47,7 @@ Partial Friend NotInheritable Class ReportWriter
 						ReportPrinter.WriteTitleBlock(Header)
 						ReportPrinter.ApplyTabStops(_rulers(1), Header)
 						ReportPrinter.ApplyFormatting(Header, 1, 1)
-						ReportPrinter.WriteTitle2(StringTable.GetString(582578), 0, Header)
+						ReportPrinter.WriteSectionTitle(StringTable.GetString(582578), 0, Header)
 						ReportPrinter.AddSectionEntry(35, 35, _sectionCount, _sections)
 						ReportPrinter.ApplyTabStops(_rulers(12), Header)
 						ReportPrinter.WriteCells(StringTable.GetString(895647), 0, StringTable.GetString(519933), 0, StringTable.GetString(329283), 0, Header)

@@ -56,7 +56,7 @@ Partial Module ReportWriter3
                         ReportPrinter.WriteTitleBlock(he)
                         ReportPrinter.ApplyTabStops(rulers(1), he)
                         ReportPrinter.ApplyFormatting(he, 1, 1)
-                        ReportPrinter.WriteTitle2(StringTable.GetString(640000), 0, he)
+                        ReportPrinter.WriteSectionTitle(StringTable.GetString(640000), 0, he)
                         ReportPrinter.ApplyFormatting(he, 1, 1)
                         ' With more than one group, a leading column holds the group label and the
                         ' tab stops differ. colOffset shifts the data cells to match.
@@ -150,9 +150,9 @@ Partial Module ReportWriter3
                                 ReportPrinter.ApplyTabStops(rulers(1), he)
                                 ReportPrinter.ApplyFormatting(he, 1, 1)
                                 If km.NumGroups = 1 Then
-                                    ReportPrinter.WriteTitle2(StringTable.GetString(860948), 0, he)
+                                    ReportPrinter.WriteSectionTitle(StringTable.GetString(860948), 0, he)
                                 Else
-                                    ReportPrinter.WriteTitle2(StringTable.GetString(1084468) + km.GroupName + StringTable.GetString(567839) + km.GroupLabels(groupIndex), 0, he)
+                                    ReportPrinter.WriteSectionTitle(StringTable.GetString(1084468) + km.GroupName + StringTable.GetString(567839) + km.GroupLabels(groupIndex), 0, he)
                                 End If
                                 ReportPrinter.ApplyTabStops(rulers(4), he)
                                 ReDim cells(8)
@@ -203,7 +203,7 @@ Partial Module ReportWriter3
                 ReportPrinter.ApplyTabStops(rulers(1), he)
                 ReportPrinter.SetRulerSixTabStops(rulers(13), 7, 0.5, 2.5, 2.8, 3.7, 4.8, 5, 6.5, 0, 1, 1, 1, 1, 0, 1)
                 ReportPrinter.ApplyFormatting(he, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(1084610), 0, he)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(1084610), 0, he)
                 ReportPrinter.ApplyTabStops(rulers(13), he)
                 ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, StringTable.GetString(928295), 0, StringTable.GetString(1084653), 0, he)
                 ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, StringTable.GetString(348075), 0, StringTable.GetString(1084674), 0, he)
@@ -257,7 +257,7 @@ Partial Module ReportWriter3
                             ReportPrinter.WriteTitleBlock(he)
                             ReportPrinter.ApplyTabStops(rulers(14), he)
                             ReportPrinter.ApplyFormatting(he, 1, 1)
-                            ReportPrinter.WriteTitle2(titles(testNo + 40) & StringTable.GetString(1085376), 0, he)
+                            ReportPrinter.WriteSectionTitle(titles(testNo + 40) & StringTable.GetString(1085376), 0, he)
                             ReportPrinter.WriteCells("", 0, "", 0, StringTable.GetString(128886), 0, StringTable.GetString(827985), 0, he)
                             ReportPrinter.WriteCells(StringTable.GetString(111410), 0, StringTable.GetString(797137), 0, StringTable.GetString(340974), 0, StringTable.GetString(797137), 0, he)
                             ReportPrinter.ApplyFormatting(he, 0, 0)
@@ -324,7 +324,7 @@ Partial Module ReportWriter3
                             ProgressReporter.DoEvents()
                             ReportPrinter.ApplyTabStops(rulers(1), he)
                             ReportPrinter.ApplyFormatting(he, 1, 1)
-                            ReportPrinter.WriteTitle2(StringTable.GetString(1085462), 0, he)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(1085462), 0, he)
                             If km.NumGroups = 1 Then
                                 ReportPrinter.ApplyTabStops(rulers(4), he)
                                 ReportPrinter.Invoke("", 0, StringTable.GetString(802546), 0, StringTable.GetString(128886), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, "", 0, he)
@@ -461,7 +461,7 @@ Partial Module ReportWriter3
                             ProgressReporter.DoEvents()
                             ReportPrinter.ApplyTabStops(rulers(1), he)
                             ReportPrinter.ApplyFormatting(he, 1, 1)
-                            ReportPrinter.WriteTitle2(StringTable.GetString(640141), 0, he)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(640141), 0, he)
                             If km.NumGroups = 1 Then
                                 ReportPrinter.ApplyTabStops(rulers(2), he)
                                 ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, he)
@@ -590,7 +590,7 @@ Partial Module ReportWriter3
                             ReportPrinter.WriteTitleBlock(he)
                             ProgressReporter.DoEvents()
                             ReportPrinter.ApplyFormatting(he, 1, 1)
-                            ReportPrinter.WriteTitle2(StringTable.GetString(1085573), 0, he)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(1085573), 0, he)
                             ReDim cells(8)
                             ReportPrinter.ApplyTabStops(rulers(11), he)
                             If km.NumGroups = 1 Then
@@ -703,9 +703,9 @@ Partial Module ReportWriter3
                                 ReportPrinter.ApplyTabStops(rulers(1), he)
                                 ReportPrinter.ApplyFormatting(he, 1, 1)
                                 If km.NumGroups = 1 Then
-                                    ReportPrinter.WriteTitle2(StringTable.GetString(1085689), 0, he)
+                                    ReportPrinter.WriteSectionTitle(StringTable.GetString(1085689), 0, he)
                                 Else
-                                    ReportPrinter.WriteTitle2(StringTable.GetString(1085766) + km.GroupName + StringTable.GetString(567839) + km.GroupLabels(groupIndex), 0, he)
+                                    ReportPrinter.WriteSectionTitle(StringTable.GetString(1085766) + km.GroupName + StringTable.GetString(567839) + km.GroupLabels(groupIndex), 0, he)
                                 End If
                                 ' cells carries three header strings here. It is cleared again
                                 ' before the first data row.
@@ -759,7 +759,7 @@ Partial Module ReportWriter3
                             ReportPrinter.WriteTitleBlock(he)
                             ReportPrinter.ApplyTabStops(rulers(1), he)
                             ReportPrinter.ApplyFormatting(he, 1, 1)
-                            ReportPrinter.WriteTitle2(StringTable.GetString(1085853), 0, he)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(1085853), 0, he)
                             groupTitle = ""
                             ReportPrinter.ApplyTabStops(rulers(9), he)
                             ' The headings span four lines. The word arrays are sized 0 to 4 and
@@ -867,7 +867,7 @@ Partial Module ReportWriter3
                                 ReportPrinter.WriteTitleBlock(he)
                                 ReportPrinter.ApplyTabStops(rulers(14), he)
                                 ReportPrinter.ApplyFormatting(he, 1, 1)
-                                ReportPrinter.WriteTitle2(StringTable.GetString(860218), 0, he)
+                                ReportPrinter.WriteSectionTitle(StringTable.GetString(860218), 0, he)
                                 ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, "", 0, StringTable.GetString(1085894), 0, "", 0, he)
                                 ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, "", 0, StringTable.GetString(1085903), 0, "", 0, he)
                                 ReportPrinter.WriteRow("", 0, StringTable.GetString(840413), 0, StringTable.GetString(1085916), 0, StringTable.GetString(799241), 0, StringTable.GetString(912726), 0, StringTable.GetString(912726), 0, StringTable.GetString(1085933), 0, he)
@@ -914,7 +914,7 @@ Partial Module ReportWriter3
                                 ReportPrinter.WriteTitleBlock(he)
                                 ReportPrinter.ApplyTabStops(rulers(14), he)
                                 ReportPrinter.ApplyFormatting(he, 1, 1)
-                                ReportPrinter.WriteTitle2(StringTable.GetString(860273), 0, he)
+                                ReportPrinter.WriteSectionTitle(StringTable.GetString(860273), 0, he)
                                 ReportPrinter.Invoke("", 0, StringTable.GetString(1085894), 0, "", 0, "", 0, "", 0, "", 0, he)
                                 ReportPrinter.Invoke("", 0, StringTable.GetString(1085903), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, StringTable.GetString(843027), 0, StringTable.GetString(843027), 0, he)
                                 ReportPrinter.Invoke("", 0, StringTable.GetString(912726), 0, clLabel, 0, clLabel, 0, StringTable.GetString(912726), 0, StringTable.GetString(912726), 0, he)
@@ -958,7 +958,7 @@ Partial Module ReportWriter3
                                 ReportPrinter.WriteTitleBlock(he)
                                 ReportPrinter.ApplyTabStops(rulers(14), he)
                                 ReportPrinter.ApplyFormatting(he, 1, 1)
-                                ReportPrinter.WriteTitle2(StringTable.GetString(860354), 0, he)
+                                ReportPrinter.WriteSectionTitle(StringTable.GetString(860354), 0, he)
                                 ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(1085894), 0, "", 0, StringTable.GetString(1086044), 0, "", 0, he)
                                 ReportPrinter.WriteRow("", 0, StringTable.GetString(1085894), 0, StringTable.GetString(1086044), 0, StringTable.GetString(1085903), 0, StringTable.GetString(1085894), 0, StringTable.GetString(1086059), 0, StringTable.GetString(1086044), 0, he)
                                 ReportPrinter.WriteRow("", 0, StringTable.GetString(1085903), 0, StringTable.GetString(1086059), 0, StringTable.GetString(860535), 0, StringTable.GetString(1085903), 0, StringTable.GetString(860535), 0, StringTable.GetString(1086059), 0, he)

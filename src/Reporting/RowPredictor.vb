@@ -676,11 +676,11 @@ Module RowPredictor
             ReportPrinter.ApplyFormatting(he, 1, 1)
             Select Case style
                Case 1
-                  ReportPrinter.WriteTitle2(labels(95), 0, he)
+                  ReportPrinter.WriteSectionTitle(labels(95), 0, he)
                Case 2
-                  ReportPrinter.WriteTitle2(labels(96), 0, he)
+                  ReportPrinter.WriteSectionTitle(labels(96), 0, he)
                Case 3
-                  ReportPrinter.WriteTitle2(labels(103), 0, he)
+                  ReportPrinter.WriteSectionTitle(labels(103), 0, he)
             End Select
             Select Case style
                Case 1, 2, 3, 5
@@ -711,7 +711,7 @@ Module RowPredictor
             ReportPrinter.WriteTitleBlock(he)
             ReportPrinter.ApplyTabStops(rulers(1), he)
             ReportPrinter.ApplyFormatting(he, 1, 1)
-            ReportPrinter.WriteTitle2(labels(13), 0, he)
+            ReportPrinter.WriteSectionTitle(labels(13), 0, he)
             ReportPrinter.ApplyTabStops(rulers(15), he)
             ReportPrinter.WriteRow("", 0, StringTable.GetString(201726), 0, StringTable.GetString(128886), 0, StringTable.GetString(800643), 0, "", 0, StringTable.GetString(800326), 0, "", 0, he)
             ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(340974), 0, StringTable.GetString(1169240), 0, StringTable.GetString(799954), 0, StringTable.GetString(1164498), 0, "", 0, he)
@@ -722,7 +722,7 @@ Module RowPredictor
             ReportPrinter.WriteTitleBlock(he)
             ReportPrinter.ApplyTabStops(rulers(1), he)
             ReportPrinter.ApplyFormatting(he, 1, 1)
-            ReportPrinter.WriteTitle2(labels(3), 0, he)
+            ReportPrinter.WriteSectionTitle(labels(3), 0, he)
             ReportPrinter.ApplyTabStops(rulers(7), he)
             ReportPrinter.ApplyFormatting(he, 1, 0)
             ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(201726), 0, StringTable.GetString(128886), 0, labels(44), 0, labels(45), 0, labels(47), 0, he)
@@ -734,7 +734,7 @@ Module RowPredictor
             ReportPrinter.WriteTitleBlock(he)
             ReportPrinter.ApplyTabStops(rulers(1), he)
             ReportPrinter.ApplyFormatting(he, 1, 1)
-            ReportPrinter.WriteTitle2(labels(6), 0, he)
+            ReportPrinter.WriteSectionTitle(labels(6), 0, he)
             ReportPrinter.ApplyTabStops(rulers(23), he)
             ReportPrinter.WriteCells("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, he)
             ReportPrinter.Invoke(StringTable.GetString(340341), 0, labels(9), 0, labels(18), 0, labels(20), 0, labels(168), 0, labels(169), 0, he)
@@ -744,7 +744,7 @@ Module RowPredictor
             ReportPrinter.WriteTitleBlock(he)
             ReportPrinter.ApplyTabStops(rulers(1), he)
             ReportPrinter.ApplyFormatting(he, 1, 1)
-            ReportPrinter.WriteTitle2(StringTable.GetString(847101), 0, he)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(847101), 0, he)
             ReportPrinter.ApplyTabStops(rulers(19), he)
             ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(799926), 0, StringTable.GetString(204463), 0, "", 0, StringTable.GetString(799954), 0, "", 0, he)
             ReportPrinter.WriteRow(StringTable.GetString(799228), 0, StringTable.GetString(797856), 0, StringTable.GetString(836215), 0, StringTable.GetString(799939), 0, StringTable.GetString(800021), 0, StringTable.GetString(799438), 0, StringTable.GetString(799963), 0, "", 0, he)
@@ -754,7 +754,7 @@ Module RowPredictor
             he.TitleRuler = rulers(6).Clone
             ReportPrinter.WriteTitleBlock(he)
             ReportPrinter.ApplyFormatting(he, 1, 1)
-            ReportPrinter.WriteTitle2(StringTable.GetString(1169276), 0, he)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(1169276), 0, he)
             ReportPrinter.ApplyTabStops(rulers(10), he)
             ReportPrinter.Invoke("", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, he)
             ReportPrinter.Invoke(StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, he)
@@ -763,7 +763,7 @@ Module RowPredictor
             he.TitleRuler = rulers(6).Clone
             ReportPrinter.WriteTitleBlock(he)
             ReportPrinter.ApplyFormatting(he, 1, 1)
-            ReportPrinter.WriteTitle2(StringTable.GetString(1169381), 0, he)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(1169381), 0, he)
             ReportPrinter.ApplyTabStops(rulers(10), he)
             ReportPrinter.Invoke("", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, he)
             ReportPrinter.Invoke(StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, he)
@@ -773,7 +773,7 @@ Module RowPredictor
             ReportPrinter.WriteTitleBlock(he)
             ReportPrinter.ApplyTabStops(rulers(1), he)
             ReportPrinter.ApplyFormatting(he, 1, 1)
-            ReportPrinter.WriteTitle2(StringTable.GetString(857271), 0, he)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(857271), 0, he)
             ReportPrinter.ApplyTabStops(rulers(11), he)
             ReportPrinter.WriteCells(StringTable.GetString(796405), 0, StringTable.GetString(340963), 0, StringTable.GetString(796405), 0, StringTable.GetString(340963), 0, he)
             ReportPrinter.ApplyFormatting(he, 0, 0)
@@ -783,7 +783,7 @@ Module RowPredictor
             ReportPrinter.WriteTitleBlock(he)
             ReportPrinter.ApplyTabStops(rulers(1), he)
             ReportPrinter.ApplyFormatting(he, 1, 1)
-            ReportPrinter.WriteTitle2(StringTable.GetString(858426), 0, he)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(858426), 0, he)
             ReportPrinter.ApplyTabStops(rulers(5), he)
             ReportPrinter.WriteCells(StringTable.GetString(895647), 0, StringTable.GetString(519933), 0, StringTable.GetString(329283), 0, he)
             ReportPrinter.WriteCells(StringTable.GetString(485590), 0, StringTable.GetString(340341), 0, StringTable.GetString(340341), 0, he)

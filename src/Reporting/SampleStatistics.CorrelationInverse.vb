@@ -156,7 +156,7 @@ Partial Friend NotInheritable Class SampleStatistics
         'Normal font for subtitle
         ReportPrinter.ApplyFormatting(ReportTable, 1, 1)
         'Sub title
-        ReportPrinter.WriteTitle2(_labels(10), 0, ReportTable)
+        ReportPrinter.WriteSectionTitle(_labels(10), 0, ReportTable)
         'Bold font for table title
         ReportPrinter.ApplyTabStops(Rulers(10), ReportTable)
         'Normal font for following lines

@@ -100,7 +100,7 @@ Partial Friend NotInheritable Class SampleStatistics
 		ReportPrinter.WriteTitleBlock(ReportTable)
 		ReportPrinter.ApplyTabStops(Rulers(1), ReportTable)
 		ReportPrinter.ApplyFormatting(ReportTable, 1, 1)
-		ReportPrinter.WriteTitle2(_labels(21), 0, ReportTable)
+		ReportPrinter.WriteSectionTitle(_labels(21), 0, ReportTable)
 		ReportPrinter.ApplyTabStops(Rulers(4), ReportTable)
 		ReportPrinter.ApplyFormatting(ReportTable, 1, 1)
 

@@ -62,7 +62,7 @@ Partial Friend NotInheritable Class SampleStatistics
                 ReportPrinter.WriteTitleBlock(ReportTable)
                 ReportPrinter.ApplyTabStops(Rulers(1), ReportTable)
                 ReportPrinter.ApplyFormatting(ReportTable, 1, 1)
-                ReportPrinter.WriteTitle2(_labels(44), 0, ReportTable)
+                ReportPrinter.WriteSectionTitle(_labels(44), 0, ReportTable)
                 ReportPrinter.ApplyTabStops(Rulers(7), ReportTable)
                 ReportPrinter.Invoke("", 0, idNames(1), 0, idNames(2), 0, _labels(45), 0, _labels(46), 0, ReportTable)
                 ReportPrinter.ApplyFormatting(ReportTable, 0, 0)

@@ -24,7 +24,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         Dim alphaText As String = StringTable.GetString(913744) & ratioText & StringTable.GetString(233983)
         ReportPrinter.ApplyFormatting(HeData, 1, 1)
         HeData.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(StringTable.GetString(971287), 0, HeData)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(971287), 0, HeData)
         ReportPrinter.SetRulerSixTabStops(_rulers(2), 4, 0.5, 3.6, 4.7, 5.1, 6, 7, 8, 0, 1, 1, 0, 0, 0, 0)
         ReportPrinter.ApplyTabStops(_rulers(2), HeData)
         ReportPrinter.WriteCells("", 0, "", 0, "", 0, StringTable.GetString(971437), 0, HeData)
@@ -66,7 +66,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         ReportPrinter.WriteTitleBlock(HeData)
         ReportPrinter.ApplyFormatting(HeData, 1, 1)
         HeData.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(StringTable.GetString(971523), 0, HeData)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(971523), 0, HeData)
         ' Reuses the tab stops set on _rulers(2) for the first table, so any change to that setup
         ' affects both tables.
         ReportPrinter.ApplyTabStops(_rulers(2), HeData)

@@ -30,13 +30,13 @@ Namespace Reporting
             Call ReportPrinter.ApplyFormatting(HeData, 1, 1)
             ' Only modes 145, 415 and 416 write a subtitle. Any other Mode leaves this line out.
             If (Mode = 145) Then
-                Call ReportPrinter.WriteTitle2(StringTable.GetString(967695), 0, HeData)
+                Call ReportPrinter.WriteSectionTitle(StringTable.GetString(967695), 0, HeData)
             Else
                 If (Mode = 415) Then
-                    Call ReportPrinter.WriteTitle2(StringTable.GetString(967859), 0, HeData)
+                    Call ReportPrinter.WriteSectionTitle(StringTable.GetString(967859), 0, HeData)
                 Else
                     If (Mode = 416) Then
-                        Call ReportPrinter.WriteTitle2(StringTable.GetString(968021), 0, HeData)
+                        Call ReportPrinter.WriteSectionTitle(StringTable.GetString(968021), 0, HeData)
                     End If
                 End If
             End If

@@ -25,7 +25,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         ' Tab stops must be applied before any WriteRow, or the seven cells will not line up.
         ReportPrinter.ApplyTabStops(_rulers(2), HeData)
         ReportPrinter.ApplyFormatting(HeData, 1, 1)
-        ReportPrinter.WriteTitle2(StringTable.GetString(965352), 0, HeData)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(965352), 0, HeData)
 
         ReportPrinter.ApplyFormatting(HeData, 1, 0)
         ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, StringTable.GetString(900449), 0, StringTable.GetString(128886), 0, StringTable.GetString(128886), 0, HeData)

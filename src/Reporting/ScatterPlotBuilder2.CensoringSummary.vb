@@ -13,7 +13,7 @@ Namespace Reporting
             ReportPrinter.ApplyTabStops(Rulers(1), _reportTable)
             ReportPrinter.ApplyFormatting(_reportTable, 1, 1)
             _reportTable.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(Labels2(88), 0, _reportTable)
+            ReportPrinter.WriteSectionTitle(Labels2(88), 0, _reportTable)
             ReportPrinter.ApplyTabStops(Rulers(8), _reportTable)
             ReportPrinter.ApplyFormatting(_reportTable, 1, 1)
             ReportPrinter.Invoke(Labels2(3), 0, "", 0, "", 0, _variableNames(1), 0, _variableNames(1), 0, _reportTable)
@@ -56,9 +56,9 @@ Namespace Reporting
 
             ' This switches back to header formatting for the second section's title.
             ReportPrinter.ApplyFormatting(_reportTable, 1, 1)
-            ' FirstSectionTitle is reset before each WriteTitle2 call.
+            ' FirstSectionTitle is reset before each WriteSectionTitle call.
             _reportTable.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(1337087), 0, _reportTable)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(1337087), 0, _reportTable)
             ReportPrinter.WriteCells(StringTable.GetString(340341), 0, StringTable.GetString(204463), 0, _reportTable)
             ReportPrinter.ApplyFormatting(_reportTable, 0, 0)
             ' Variable names and averages are indexed from 1. LastIndex is a field, so it ends at

@@ -10,7 +10,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
         Call ReportPrinter.ApplyTabStops(Rulers(1), _reportTable)
         Call ReportPrinter.ApplyFormatting(_reportTable, 1, 1)
         _reportTable.FirstSectionTitle = 1
-        Call ReportPrinter.WriteTitle2(Labels2(2), 0, _reportTable)
+        Call ReportPrinter.WriteSectionTitle(Labels2(2), 0, _reportTable)
         Call ReportPrinter.ApplyTabStops(Rulers(2), _reportTable)
         Call ReportPrinter.WriteRow(StringTable.GetString(796405), 0, StringTable.GetString(796405), 0, StringTable.GetString(128886), 0, "", 0, StringTable.GetString(799954), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _reportTable)
         Call ReportPrinter.WriteRow(StringTable.GetString(437238), 0, StringTable.GetString(811864), 0, StringTable.GetString(340974), 0, StringTable.GetString(188752), 0, StringTable.GetString(799963), 0, NoteText & StringTable.GetString(912713), 0, NoteText & StringTable.GetString(912713), 0, _reportTable)

@@ -17,7 +17,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
         ReportPrinter.ApplyTabStops(Rulers(1), _reportTable)
         ReportPrinter.ApplyFormatting(_reportTable, 1, 1)
         _reportTable.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(Labels2(17), 0, _reportTable)
+        ReportPrinter.WriteSectionTitle(Labels2(17), 0, _reportTable)
         ReportPrinter.ApplyTabStops(Rulers(10), _reportTable)
         Select Case CensorSettings.distribution
             Case 3, 5, 7 : TitleText = StringTable.GetString(352842)

@@ -19,7 +19,7 @@ Namespace Reporting
             ReportPrinter.ApplyTabStops(Rulers(1), _reportTable)
             ReportPrinter.ApplyFormatting(_reportTable, 1, 1)
             _reportTable.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(Labels2(86), 0, _reportTable)
+            ReportPrinter.WriteSectionTitle(Labels2(86), 0, _reportTable)
 
             ReportPrinter.ApplyTabStops(Rulers(9), _reportTable)
             ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(844446), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _reportTable)

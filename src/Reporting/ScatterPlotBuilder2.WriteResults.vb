@@ -16,7 +16,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
 
         ReportPrinter.ApplyFormatting(_reportTable, 1, 1)
         _reportTable.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(Labels2(85), 0, _reportTable)
+        ReportPrinter.WriteSectionTitle(Labels2(85), 0, _reportTable)
 
         '--Output comparisons
         ReportPrinter.ApplyTabStops(Rulers(9), _reportTable)

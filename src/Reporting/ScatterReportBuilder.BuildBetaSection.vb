@@ -17,7 +17,7 @@ Partial Friend NotInheritable Class ScatterReportBuilder
             ReportPrinter.WriteTitleBlock(HeadingSection)
             ReportPrinter.ApplyTabStops(Rulers(1), HeadingSection)
             ReportPrinter.ApplyFormatting(HeadingSection, 1, 1)
-            ReportPrinter.WriteTitle2(StringTable.GetString(1079242), 0, HeadingSection)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(1079242), 0, HeadingSection)
             ReportPrinter.WriteBlankLine(HeadingSection)
             ReportPrinter.ApplyFormatting(HeadingSection, 0, 0)
             ReportPrinter.AddSectionEntry(1, 1, RulerMarks, Sections)

@@ -16,9 +16,9 @@ ReportPrinter.ApplyTabStops(Rulers(6), (HeadingSection))
 ' Formatting set to 1, 1 stays in effect for the title and header rows. It is switched back with
 ' 0, 0 before the label row.
 ReportPrinter.ApplyFormatting(HeadingSection, 1, 1)
-' FirstSectionTitle is set before WriteTitle2, which is the next call to use HeadingSection.
+' FirstSectionTitle is set before WriteSectionTitle, which is the next call to use HeadingSection.
 HeadingSection.FirstSectionTitle = 1
-ReportPrinter.WriteTitle2(StringTable.GetString(871923), 0, HeadingSection)
+ReportPrinter.WriteSectionTitle(StringTable.GetString(871923), 0, HeadingSection)
 ReportPrinter.WriteBlankLine((HeadingSection))
 ReportPrinter.AddSectionEntry(8, 8, RulerMarks, Sections)
 ReportPrinter.Invoke(StringTable.GetString(340278), 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, "", 0, StringTable.GetString(804509), 0, (HeadingSection))

@@ -49,7 +49,7 @@ Partial Friend NotInheritable Class ScatterReportBuilder
                 ReportPrinter.ApplyTabStops(Rulers(1), HeadingSection)
 
                 ReportPrinter.ApplyFormatting(HeadingSection, 1, 1)
-                ReportPrinter.WriteTitle2((StringTable.GetString(1077991)), 0, HeadingSection)
+                ReportPrinter.WriteSectionTitle((StringTable.GetString(1077991)), 0, HeadingSection)
 
                 ReportPrinter.WriteBlankLine(HeadingSection)
 
@@ -103,7 +103,7 @@ Partial Friend NotInheritable Class ScatterReportBuilder
                 ReportPrinter.WriteTitleBlock(HeadingSection)
                 ReportPrinter.ApplyTabStops(Rulers(1), HeadingSection)
                 ReportPrinter.ApplyFormatting(HeadingSection, 1, 1)
-                ReportPrinter.WriteTitle2((StringTable.GetString(1078109)), 0, HeadingSection)
+                ReportPrinter.WriteSectionTitle((StringTable.GetString(1078109)), 0, HeadingSection)
                 ReportPrinter.WriteBlankLine(HeadingSection)
 
                 ReportPrinter.ApplyTabStops(Rulers(4), HeadingSection)

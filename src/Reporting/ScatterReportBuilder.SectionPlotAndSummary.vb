@@ -56,11 +56,11 @@ Partial Friend NotInheritable Class ScatterReportBuilder
 
                 Select Case PlotKind
                     Case Is = 0
-                        Call ReportPrinter.WriteTitle2(StringTable.GetString(812042), 0, HeadingSection)
+                        Call ReportPrinter.WriteSectionTitle(StringTable.GetString(812042), 0, HeadingSection)
                     Case Is = 1
-                        Call ReportPrinter.WriteTitle2(StringTable.GetString(1078230), 0, HeadingSection)
+                        Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1078230), 0, HeadingSection)
                     Case Else
-                        Call ReportPrinter.WriteTitle2(StringTable.GetString(1078279), 0, HeadingSection)
+                        Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1078279), 0, HeadingSection)
                 End Select
 
                 Call ReportPrinter.WriteBlankLine(HeadingSection)
@@ -187,7 +187,7 @@ Partial Friend NotInheritable Class ScatterReportBuilder
 
         HeadingSection.FirstSectionTitle = 1
 
-        Call ReportPrinter.WriteTitle2(StringTable.GetString(676010), 0, HeadingSection)
+        Call ReportPrinter.WriteSectionTitle(StringTable.GetString(676010), 0, HeadingSection)
 
         Call ReportPrinter.AddSectionEntry(1, 1, RulerMarks, Sections)
 

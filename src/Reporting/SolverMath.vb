@@ -105,7 +105,7 @@ Module SolverMath
         ReportPrinter.ApplyTabStops(bodyRuler, header)
         ReportPrinter.ApplyFormatting(header, 1, 1)
         header.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(StringTable.GetString(626900), 0, header)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(626900), 0, header)
         ReportPrinter.WriteBlankLine(header)
         ReportPrinter.ApplyTabStops(tailRuler, header)
         ReportPrinter.ApplyFormatting(header, 0, 0)

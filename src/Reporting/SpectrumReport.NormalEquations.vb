@@ -105,7 +105,7 @@ Partial Friend NotInheritable Class SpectrumReport
                 ReportPrinter.WriteTitleBlock(_document)
                 ReportPrinter.ApplyTabStops(_rulers(1), _document)
                 ReportPrinter.ApplyFormatting(_document, 1, 1)
-                ReportPrinter.WriteTitle2(_labels(2), 0, _document)
+                ReportPrinter.WriteSectionTitle(_labels(2), 0, _document)
                 ' Only the first four parameter names fit as headers; with fewer than four
                 ' parameters the remaining header cells stay empty.
                 ReDim _cachedObjects(4)

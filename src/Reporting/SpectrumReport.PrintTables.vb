@@ -27,7 +27,7 @@ Partial Friend NotInheritable Class SpectrumReport
         ReportPrinter.ApplyFormatting(_document, 1, 1)
 
         _document.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(StringTable.GetString(908030) & ReportTitle, 0, _document)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(908030) & ReportTitle, 0, _document)
 
         ReportPrinter.AddSectionEntry(124, 57, ResultCode, _sections)
 
@@ -102,7 +102,7 @@ Partial Friend NotInheritable Class SpectrumReport
                 ReportPrinter.ApplyTabStops(_rulers(1), _document)
 
                 ReportPrinter.ApplyFormatting(_document, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(908097) & ReportTitle, 0, _document)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(908097) & ReportTitle, 0, _document)
 
                 ReportPrinter.AddSectionEntry(124, 59, ResultCode, _sections)
 

@@ -11,7 +11,7 @@ Private Sub PrintSummary()
     ReportPrinter.ApplyFormatting(_document, 1, 1)
     _document.FirstSectionTitle = 1
 
-    ReportPrinter.WriteTitle2(_labels(5), 0, _document)
+    ReportPrinter.WriteSectionTitle(_labels(5), 0, _document)
     ReportPrinter.AddSectionEntry(124, 5, ResultCode, _sections)
     ReportPrinter.ApplyFormatting(_document, 0, 0)
     ReportPrinter.ApplyTabStops(_rulers(9), _document)
@@ -128,7 +128,7 @@ Private Sub BuildSummaryReport()
     ReportPrinter.ApplyTabStops(_rulers(1), _document)
     ReportPrinter.ApplyFormatting(_document, 1, 1)
     _document.FirstSectionTitle = 1
-    ReportPrinter.WriteTitle2(StringTable.GetString(811815), 0, _document)
+    ReportPrinter.WriteSectionTitle(StringTable.GetString(811815), 0, _document)
 
     ReportPrinter.AddSectionEntry(124, 8, ResultCode, _sections)
     ReportPrinter.ApplyFormatting(_document, 0, 0)

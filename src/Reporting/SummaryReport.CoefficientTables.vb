@@ -18,7 +18,7 @@ Partial Friend NotInheritable Class SummaryReport
 		_tableFormat.FirstSectionTitle = 1
 
 		'Insert title information
-		Call ReportPrinter.WriteTitle2(_messageTexts(2) & Keyword, 0, _tableFormat)
+		Call ReportPrinter.WriteSectionTitle(_messageTexts(2) & Keyword, 0, _tableFormat)
 
 		Call ReportPrinter.AddSectionEntry(152, 2, Bucket, Sections)
 
@@ -116,7 +116,7 @@ Partial Friend NotInheritable Class SummaryReport
 		_tableFormat.FirstSectionTitle = 1
 
 		'Insert title information
-		Call ReportPrinter.WriteTitle2(_messageTexts(6), 0, _tableFormat)
+		Call ReportPrinter.WriteSectionTitle(_messageTexts(6), 0, _tableFormat)
 
 		Call ReportPrinter.AddSectionEntry(144, 6, Bucket, Sections)
 

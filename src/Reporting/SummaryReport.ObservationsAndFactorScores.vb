@@ -21,7 +21,7 @@ Namespace Reporting
                     Call ReportPrinter.WriteTitleBlock(_tableFormat)
                     Call ReportPrinter.ApplyTabStops(_rulers(1), _tableFormat)
                     Call ReportPrinter.ApplyFormatting(_tableFormat, 1, 1)
-                    Call ReportPrinter.WriteTitle2(_messageTexts(13) & Keyword, 0, _tableFormat)
+                    Call ReportPrinter.WriteSectionTitle(_messageTexts(13) & Keyword, 0, _tableFormat)
                     Call ReportPrinter.ApplyTabStops(_rulers(7), _tableFormat)
                     Call ReportPrinter.ApplyFormatting(_tableFormat, 1, 0)
                     Call ReportPrinter.WriteRow("", 0, _messageTexts(35), 0, _messageTexts(35), 0, _messageTexts(36), 0, _
@@ -93,7 +93,7 @@ Namespace Reporting
                     Call ProgressReporter.DoEvents()
                     Call ReportPrinter.ApplyTabStops(_rulers(1), _tableFormat)
                     Call ReportPrinter.ApplyFormatting(_tableFormat, 1, 1)
-                    Call ReportPrinter.WriteTitle2(_messageTexts(3) & Keyword, 0, _tableFormat)
+                    Call ReportPrinter.WriteSectionTitle(_messageTexts(3) & Keyword, 0, _tableFormat)
                     Call ReportPrinter.ApplyTabStops(_rulers(7), _tableFormat)
                     Call ReportPrinter.ApplyFormatting(_tableFormat, 1, 0)
                     Call ReportPrinter.WriteCells("", 0, "", 0, "", 0, _messageTexts(36), 0, _tableFormat)

@@ -84,7 +84,7 @@ Partial Friend NotInheritable Class SummaryReport
                 ReportPrinter.WriteTitleBlock(_tableFormat)
                 ReportPrinter.ApplyTabStops(_rulers(9), _tableFormat)
                 ReportPrinter.ApplyFormatting(_tableFormat, 1, 1)
-                ReportPrinter.WriteTitle2(_messageTexts(64) & Keyword, 0, _tableFormat)
+                ReportPrinter.WriteSectionTitle(_messageTexts(64) & Keyword, 0, _tableFormat)
                 ReportPrinter.WriteCells(_messageTexts(101), 0, _messageTexts(97), 0, _messageTexts(98), 0, _messageTexts(105), 0, _tableFormat)
                 ReportPrinter.ApplyFormatting(_tableFormat, 0, 0)
             End If

@@ -221,7 +221,7 @@ PastLoop1:
                     ReportPrinter.ApplyTabStops(Q(1), Heading)
                     ReportPrinter.ApplyFormatting(Heading, 1, 1)
                     Heading.FirstSectionTitle = 1
-                    ReportPrinter.WriteTitle2(StringTable.GetString(640000), 0, Heading)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(640000), 0, Heading)
                     ReportPrinter.WriteBlankLine(Heading)
                     ReportPrinter.ApplyFormatting(Heading, 1, 1)
                     If Pw.NumGroups > 1 Then
@@ -317,7 +317,7 @@ PastLoop1:
                                 ProgressReporter.DoEvents()
                                 ReportPrinter.ApplyTabStops(Q(1), Heading)
                                 ReportPrinter.ApplyFormatting(Heading, 1, 1)
-                                ReportPrinter.WriteTitle2(StringTable.GetString(1172805), 0, Heading)
+                                ReportPrinter.WriteSectionTitle(StringTable.GetString(1172805), 0, Heading)
                                 ReportPrinter.WriteBlankLine(Heading)
 
                                 If Pw.NumGroups = 1 Then
@@ -488,9 +488,9 @@ PastLoop1:
                                     ReportPrinter.ApplyFormatting(Heading, 1, 1)
                                     ReportPrinter.WriteBlankLine(Heading)
                                     If Pw.NumGroups = 1 Then
-                                        ReportPrinter.WriteTitle2(StringTable.GetString(695985), 0, Heading)
+                                        ReportPrinter.WriteSectionTitle(StringTable.GetString(695985), 0, Heading)
                                     Else
-                                        ReportPrinter.WriteTitle2(StringTable.GetString(1173063) & Pw.GroupName & StringTable.GetString(567839) & Pw.GroupLabels(G), 0, Heading)
+                                        ReportPrinter.WriteSectionTitle(StringTable.GetString(1173063) & Pw.GroupName & StringTable.GetString(567839) & Pw.GroupLabels(G), 0, Heading)
                                     End If
                                     ReportPrinter.WriteBlankLine(Heading)
                                     ReportPrinter.ApplyTabStops(Q(4), Heading)
@@ -549,7 +549,7 @@ PastLoop1:
                             0, 1, 1, 1, 1, 0, 1)
                     ReportPrinter.ApplyFormatting(Heading, 1, 1)
                     Heading.FirstSectionTitle = 1
-                    ReportPrinter.WriteTitle2(StringTable.GetString(1084610), 0, Heading)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(1084610), 0, Heading)
                     ReportPrinter.WriteCells(StringTable.GetString(800119), 0, Heading)
                     ReportPrinter.ApplyFormatting(Heading, 0, 0)
                     ReportPrinter.WriteCells(StringTable.GetString(1173161), 0, Heading)
@@ -593,7 +593,7 @@ PastLoop1:
                     If Pw.NumGroups > 2 Then
                         ReportPrinter.ApplyFormatting(Heading, 1, 1)
                         Heading.FirstSectionTitle = 1
-                        ReportPrinter.WriteTitle2(StringTable.GetString(1173483), 0, Heading)
+                        ReportPrinter.WriteSectionTitle(StringTable.GetString(1173483), 0, Heading)
                         ReportPrinter.WriteCells(StringTable.GetString(800119), 0, Heading)
                         ReportPrinter.ApplyFormatting(Heading, 0, 0)
                         ReportPrinter.WriteCells(StringTable.GetString(1173546), 0, Heading)
@@ -705,7 +705,7 @@ PastLoop1:
                         ReportPrinter.ApplyTabStops(Q(14), Heading)
                         ReportPrinter.ApplyFormatting(Heading, 1, 1)
                         Heading.FirstSectionTitle = 1
-                        ReportPrinter.WriteTitle2(V(TestNum + 40) & StringTable.GetString(1085376), 0, Heading)
+                        ReportPrinter.WriteSectionTitle(V(TestNum + 40) & StringTable.GetString(1085376), 0, Heading)
                         ReportPrinter.WriteCells("", 0, "", 0, StringTable.GetString(128886), 0, StringTable.GetString(827985), 0, Heading)
                         ReportPrinter.WriteCells(StringTable.GetString(111410), 0, StringTable.GetString(797137), 0, _
                                       StringTable.GetString(340974), 0, StringTable.GetString(797137), 0, Heading)
@@ -763,7 +763,7 @@ PastLoop1:
                             ReportPrinter.ApplyTabStops(Q(1), Heading)
                             ReportPrinter.ApplyFormatting(Heading, 1, 1)
                             ReportPrinter.WriteBlankLine(Heading)
-                            ReportPrinter.WriteTitle2(StringTable.GetString(1173742), 0, Heading)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(1173742), 0, Heading)
                             ReportPrinter.WriteBlankLine(Heading)
 
                             If Pw.NumGroups = 1 Then
@@ -934,7 +934,7 @@ PastLoop1:
                             ReportPrinter.ApplyTabStops(Q(1), Heading)
                             ReportPrinter.ApplyFormatting(Heading, 1, 1)
                             ReportPrinter.WriteBlankLine(Heading)
-                            ReportPrinter.WriteTitle2(StringTable.GetString(695886), 0, Heading)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(695886), 0, Heading)
                             ReportPrinter.WriteBlankLine(Heading)
 
                             If Pw.NumGroups = 1 Then

@@ -52,7 +52,7 @@ Partial Friend NotInheritable Class TwoStageRegression
 
 						ReportPrinter.ApplyFormatting(_report, 1, 1)
 
-						ReportPrinter.WriteTitle2(StringTable.GetString(718494), 0, _report)
+						ReportPrinter.WriteSectionTitle(StringTable.GetString(718494), 0, _report)
 
 						ReportPrinter.WriteBlankLine(_report)
 
@@ -169,7 +169,7 @@ Partial Friend NotInheritable Class TwoStageRegression
 
 		_report.FirstSectionTitle = 1
 
-		ReportPrinter.WriteTitle2(StringTable.GetString(655586), 0, _report)
+		ReportPrinter.WriteSectionTitle(StringTable.GetString(655586), 0, _report)
 
 		Dim Temp(8) As Double
 		Dim PRuler As ReportTypes.RulerType

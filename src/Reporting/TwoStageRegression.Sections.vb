@@ -71,7 +71,7 @@ Partial Friend NotInheritable Class TwoStageRegression
         ReportPrinter.WriteTitleBlock(_report)
         ReportPrinter.ApplyTabStops(_rulers(1), _report)
         ReportPrinter.ApplyFormatting(_report, 1, 1)
-        ReportPrinter.WriteTitle2(StringTable.GetString(1171787), 0, _report)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(1171787), 0, _report)
         ReportPrinter.WriteBlankLine(_report)
         ReportPrinter.ApplyFormatting(_report, 0, 0)
         ReportPrinter.WriteCells(_model.Collab(1) & StringTable.GetString(512827), 0, _report)

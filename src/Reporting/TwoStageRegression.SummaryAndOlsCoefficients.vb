@@ -21,7 +21,7 @@ Namespace Reporting
 
             Call ReportPrinter.ApplyTabStops(_rulers(1), _report)
             Call ReportPrinter.ApplyFormatting(_report, 1, 1)
-            Call ReportPrinter.WriteTitle2(StringTable.GetString(634084), 0, _report)
+            Call ReportPrinter.WriteSectionTitle(StringTable.GetString(634084), 0, _report)
             Call ReportPrinter.WriteBlankLine(_report)
 
             Call ReportPrinter.SetRulerSixTabStops(ColumnRuler, 4, 0.5, 3R, 4R, 6.25, 0R, 0R, 0R, 0, 0, 0, 0, 0, 0, 0)
@@ -103,7 +103,7 @@ Namespace Reporting
 
             Call ReportPrinter.ApplyFormatting(_report, 1, 1)
             _report.FirstSectionTitle = 1
-            Call ReportPrinter.WriteTitle2(StringTable.GetString(201097), 0, _report)
+            Call ReportPrinter.WriteSectionTitle(StringTable.GetString(201097), 0, _report)
 
             Call ReportPrinter.AddSectionEntry(144, 6, _rulerPosition, _sectionLists)
 

@@ -33,7 +33,7 @@ Partial Friend NotInheritable Class TwoStageRegression
                     ProgressReporter.DoEvents()
                     ReportPrinter.ApplyTabStops(_rulers(1), _report)
                     ReportPrinter.ApplyFormatting(_report, 1, 1)
-                    ReportPrinter.WriteTitle2(StringTable.GetString(1334784) + _model.Collab(1 + _model.Kex + jj), 0, _report)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(1334784) + _model.Collab(1 + _model.Kex + jj), 0, _report)
                     ReportPrinter.WriteBlankLine(_report)
                     ReportPrinter.ApplyTabStops(st, _report)
                     ReportPrinter.ApplyFormatting(_report, 1, 1)

@@ -35,7 +35,7 @@ Partial Friend NotInheritable Class TwoStageRegression
                 ProgressReporter.DoEvents()
                 ReportPrinter.ApplyTabStops(_rulers(1), _report)
                 ReportPrinter.ApplyFormatting(_report, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(1334955), 0, _report)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(1334955), 0, _report)
                 ReportPrinter.WriteBlankLine(_report)
                 ReportPrinter.ApplyTabStops(d, _report)
                 ReportPrinter.ApplyFormatting(_report, 1, 1)

@@ -64,7 +64,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                                 If (.wMLE.Threshold.Value <> 0) Then
                                     _headerText = _headerText & StringTable.GetString(1019136) & ValueFormatter.FormatValue(.wMLE.Threshold.Value, _dataSet.ValueFormat)
                                 End If
-                                ReportPrinter.WriteTitle2(_headerText, 0, _heSection)
+                                ReportPrinter.WriteSectionTitle(_headerText, 0, _heSection)
                                 ' Clear the header text so it is not carried into the next
                                 ' heading.
                                 _headerText = ""

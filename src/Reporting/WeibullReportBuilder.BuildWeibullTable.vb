@@ -96,7 +96,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                         End If
                         If .wMLE.Threshold.Value <> 0 Then _
                             _headerText += StringTable.GetString(1019136) + ValueFormatter.FormatValue(.wMLE.Threshold.Value, _dataSet.P1MaxDec)
-                        ReportPrinter.WriteTitle2(_headerText, 0, _heSection)
+                        ReportPrinter.WriteSectionTitle(_headerText, 0, _heSection)
                         _headerText = ""
                         ReportPrinter.ApplyTabStops(_rulers(9), _heSection)
                         ' Four title lines fill the five heading arrays sized below.

@@ -12,7 +12,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
         ' When the setting is 1, the title is the label alone; otherwise the unit name and group
         ' label are appended.
         If _dataSet.PrintAllHeaderFont = 1 Then
-            Call ReportPrinter.WriteTitle2(_labels(15), 0, _heSection)
+            Call ReportPrinter.WriteSectionTitle(_labels(15), 0, _heSection)
         Else
             Dim Segment As String() = New String(4) {}
             Segment(0) = _labels(15)
@@ -20,7 +20,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
             Segment(2) = _unitNames(_dataSet.UnitIndex)
             Segment(3) = StringTable.GetString(567839)
             Segment(4) = _groupLabels(_groupIndex)
-            Call ReportPrinter.WriteTitle2(String.Concat(Segment), 0, _heSection)
+            Call ReportPrinter.WriteSectionTitle(String.Concat(Segment), 0, _heSection)
         End If
         Call ReportPrinter.ApplyTabStops(_rulers(6), _heSection)
         Call ReportPrinter.Invoke(StringTable.GetString(364478), 0, StringTable.GetString(843034), 0, StringTable.GetString(105128), 0, StringTable.GetString(20159), 0, StringTable.GetString(1019331), 0, _heSection)
@@ -77,7 +77,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
         Call ReportPrinter.ApplyFormatting(_heSection, 1, 1)
         _heSection.FirstSectionTitle = 1
         If _dataSet.PrintAllHeaderFont = 1 Then
-            Call ReportPrinter.WriteTitle2(_labels(88), 0, _heSection)
+            Call ReportPrinter.WriteSectionTitle(_labels(88), 0, _heSection)
         Else
             Dim Segment As String() = New String(4) {}
             Segment(0) = _labels(88)
@@ -85,7 +85,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
             Segment(2) = _unitNames(_dataSet.UnitIndex)
             Segment(3) = StringTable.GetString(567839)
             Segment(4) = _groupLabels(_groupIndex)
-            Call ReportPrinter.WriteTitle2(String.Concat(Segment), 0, _heSection)
+            Call ReportPrinter.WriteSectionTitle(String.Concat(Segment), 0, _heSection)
         End If
         Call ReportPrinter.ApplyTabStops(_rulers(8), _heSection)
         ' The header is two lines: the first uses formatting (1, 0), and the column titles use (1,

@@ -73,7 +73,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                             ' The threshold is named only when it is nonzero.
                             If (.wMLE.Threshold.Value <> 0) Then _headerText &= StringTable.GetString(1019136) & ValueFormatter.FormatValue(.wMLE.Threshold.Value, _dataSet.ValueFormat)
 
-                            ReportPrinter.WriteTitle2(_headerText, 0, _heSection)
+                            ReportPrinter.WriteSectionTitle(_headerText, 0, _heSection)
                             ' Cleared so the next page break rebuilds the heading from scratch.
                             _headerText = ""
 

@@ -107,7 +107,7 @@ Partial NotInheritable Class WeibullReportBuilder
 							_headerText = WeibullCalculations.GetDistributionName(_dataSet.DistributionType) + StringTable.GetString(50054) + _labels(86) + StringTable.GetString(912502) + _unitNames(_dataSet.GroupVariable) + StringTable.GetString(567839) + _groupLabels(_groupIndex)
 						End If
 						If .wMLE.Threshold.Value <> 0 Then _headerText = _headerText + StringTable.GetString(1019136) + ValueFormatter.FormatValue(.wMLE.Threshold.Value, _dataSet.ValueFormat)
-						ReportPrinter.WriteTitle2(_headerText, 0, _heSection)
+						ReportPrinter.WriteSectionTitle(_headerText, 0, _heSection)
 						_headerText = ""
 						ReportPrinter.ApplyTabStops(_rulers(9), _heSection)
 

@@ -25,7 +25,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
         ReportPrinter.WriteTitleBlock(_heSection)
         ReportPrinter.ApplyTabStops(_rulers(2), _heSection)
         ReportPrinter.ApplyFormatting(_heSection, 1, 1)
-        ReportPrinter.WriteTitle2(_labels(68) & StringTable.GetString(50054) & _groupLabels(group), 0, _heSection)
+        ReportPrinter.WriteSectionTitle(_labels(68) & StringTable.GetString(50054) & _groupLabels(group), 0, _heSection)
         ReportPrinter.ApplyFormatting(_heSection, 0, 0)
         For point As Integer = 1 To _linePlotParms.NumSurvivors
             ReportPrinter.WriteCells(ValueFormatter.FormatValue(_survivalCurveTable(0, group, point), _dataSet.ValueFormat), 0, _

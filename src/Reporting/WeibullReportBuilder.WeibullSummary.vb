@@ -38,7 +38,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
             End If
 
             _heSection.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(_headerText, 0, _heSection)
+            ReportPrinter.WriteSectionTitle(_headerText, 0, _heSection)
             ' Cleared so the next section does not pick up this heading text.
             _headerText = ""
             
@@ -214,7 +214,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                         _headerText = _headerText & StringTable.GetString(1019136) & ValueFormatter.FormatValue(.wMLE.Threshold.Value, _dataSet.NumberFormat)
                     End If
 
-                    ReportPrinter.WriteTitle2(_headerText, 0, _heSection)
+                    ReportPrinter.WriteSectionTitle(_headerText, 0, _heSection)
                     _headerText = ""
 
                     'Column header

@@ -23,9 +23,9 @@ Namespace Reporting
             ' With LabFlag equal to 1 the title leaves out the unit and group names; otherwise
             ' UnitIndex and _groupIndex must be valid indices into _unitNames and _groupLabels.
             If _dataSet.LabFlag = 1 Then
-                ReportPrinter.WriteTitle2(WeibullCalculations.GetDistributionName(_dataSet.DistributionIndex) & StringTable.GetString(50054) & _labels(2), 0, _heSection)
+                ReportPrinter.WriteSectionTitle(WeibullCalculations.GetDistributionName(_dataSet.DistributionIndex) & StringTable.GetString(50054) & _labels(2), 0, _heSection)
             Else
-                ReportPrinter.WriteTitle2(WeibullCalculations.GetDistributionName(_dataSet.DistributionIndex) & StringTable.GetString(50054) & _labels(2) & StringTable.GetString(912502) _
+                ReportPrinter.WriteSectionTitle(WeibullCalculations.GetDistributionName(_dataSet.DistributionIndex) & StringTable.GetString(50054) & _labels(2) & StringTable.GetString(912502) _
                    & _unitNames(_dataSet.UnitIndex) & StringTable.GetString(567839) & _groupLabels(_groupIndex), _
                    0, _heSection)
             End If

@@ -45,7 +45,7 @@ Partial Friend NotInheritable Class ZinbReportWriter
 				Call ReportPrinter.ApplyTabStops(_rulers(1), Report)
 
 				Call ReportPrinter.ApplyFormatting(Report, 1, 1)
-				Call ReportPrinter.WriteTitle2(StringTable.GetString(1342428), 0, Report)
+				Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1342428), 0, Report)
 				Call ReportPrinter.WriteBlankLine(Report)
 
 				AcRank = New Integer(8) {0, 1, 1, 1, 1, 1, 1, 1, 1}

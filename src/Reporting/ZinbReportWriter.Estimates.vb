@@ -49,7 +49,7 @@ Partial Friend NotInheritable Class ZinbReportWriter
 
 				YName = d.Mdl(0).YName
 
-				ReportPrinter.WriteTitle2(StringTable.GetString(1341700), 0, Report)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(1341700), 0, Report)
 
 				' d.CcStr is inserted into the last two headings, which sit above the limit
 				' columns.
@@ -159,7 +159,7 @@ Partial Friend NotInheritable Class ZinbReportWriter
 				ReportPrinter.ApplyTabStops(_rulers(9), Report)
 
 				ReportPrinter.ApplyFormatting(Report, 1, 1)
-				ReportPrinter.WriteTitle2(StringTable.GetString(1072047) & ValueFormatter.FormatValue(d.Exposure, NumberFormats(7)), 0, Report)
+				ReportPrinter.WriteSectionTitle(StringTable.GetString(1072047) & ValueFormatter.FormatValue(d.Exposure, NumberFormats(7)), 0, Report)
 				ReportPrinter.WriteBlankLine(Report)
 				ReportPrinter.WriteRow("", 0, StringTable.GetString(180489), 0, StringTable.GetString(1072114), 0, StringTable.GetString(1072114), 0, StringTable.GetString(1072114), 0, StringTable.GetString(1072114), 0, StringTable.GetString(1072114), 0, Report)
 				ReportPrinter.WriteRow("", 0, StringTable.GetString(654168), 0, StringTable.GetString(1072133), 0, StringTable.GetString(1072133), 0, StringTable.GetString(1072133), 0, StringTable.GetString(1072133), 0, StringTable.GetString(1072133), 0, Report)

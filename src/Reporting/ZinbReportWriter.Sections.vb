@@ -66,7 +66,7 @@ Partial Friend NotInheritable Class ZinbReportWriter
         ReportPrinter.WriteTitleBlock(Report)
         ReportPrinter.ApplyTabStops(ruler, Report)
         ReportPrinter.ApplyFormatting(Report, 1, 1)
-        ReportPrinter.WriteTitle2(title, 0, Report)
+        ReportPrinter.WriteSectionTitle(title, 0, Report)
         ReportPrinter.WriteBlankLine(Report)
         ReportPrinter.ApplyFormatting(Report, 0, 0)
     End Sub

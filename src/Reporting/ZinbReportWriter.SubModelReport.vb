@@ -40,7 +40,7 @@ Namespace Reporting
                     '   header titles
                     ReportPrinter.ApplyFormatting(Report, 1, 1)
                     'Title the table
-                    ReportPrinter.WriteTitle2(StringTable.GetString(1072424), 0, Report)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(1072424), 0, Report)
 
                     'This command creates the table's heading (all the text above the line)
                     ReportPrinter.WriteBlankLine(Report)
@@ -194,7 +194,7 @@ Namespace Reporting
                     '   header titles
                     ReportPrinter.ApplyFormatting(Report, 1, 1)
                     'Title the table
-                    ReportPrinter.WriteTitle2(StringTable.GetString(867185), 0, Report)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(867185), 0, Report)
 
                     'This command creates the table's heading (all the text above
                     '   the line)

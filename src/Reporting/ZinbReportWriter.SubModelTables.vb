@@ -36,7 +36,7 @@ Partial Friend NotInheritable Class ZinbReportWriter
 
                 ReportPrinter.ApplyTabStops(_rulers(1), Report)
                 ReportPrinter.ApplyFormatting(Report, 1, 1)
-                ReportPrinter.WriteTitle2(StringTable.GetString(867281), 0, Report)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(867281), 0, Report)
                 ReportPrinter.WriteBlankLine(Report)
                 ReportPrinter.ApplyTabStops(_rulers(8), Report)
                 ReportPrinter.Invoke(StringTable.GetString(840588), 0, _
@@ -201,7 +201,7 @@ Partial Friend NotInheritable Class ZinbReportWriter
 
         ReportPrinter.ApplyFormatting(Report, 1, 1)
 
-        ReportPrinter.WriteTitle2(StringTable.GetString(1342322), 0, Report)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(1342322), 0, Report)
 
         ReportPrinter.WriteBlankLine(Report)
 

@@ -21,7 +21,7 @@ Namespace Reporting
 
             ReportPrinter.ApplyFormatting(Report, 1, 1)
             Report.FirstSectionTitle = 1
-            ReportPrinter.WriteTitle2(StringTable.GetString(576077), 0, Report)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(576077), 0, Report)
             ReportPrinter.WriteBlankLine(Report)
 
             ReportPrinter.AddSectionEntry(11, 11, _sectionCount, _sectionLists)
