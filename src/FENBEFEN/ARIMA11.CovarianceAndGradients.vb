@@ -183,7 +183,7 @@ Partial Public NotInheritable Class ARIMA11
 
 #Region "HiddenSubs"
 
-    Private Sub WriteResultsTable2()
+    Private Sub WriteCandidateModelTable()
 
         Reporting.ReportSettings.PageLayout.OutputWidth = _lagCount + 4
         SectionOpened = 0

@@ -168,7 +168,7 @@ Partial Public NotInheritable Class ARIMA11
 
         Reporting.ProgressReporter.DoEvents()
         If CalendarFlag = 1 Then
-            WriteResultsTable2()
+            WriteCandidateModelTable()
         End If
         WriteSummary()
         Reporting.ProgressReporter.DoEvents()

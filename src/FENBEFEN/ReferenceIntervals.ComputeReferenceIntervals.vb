@@ -268,11 +268,11 @@ Partial Public NotInheritable Class ReferenceIntervals
         End If
 
         If _fontSize <> 0 Then
-            BuildReport3()
+            WriteNormalLimitsTable()
         End If
 
         If _pointSize <> 0 Then
-            BuildReport2()
+            WritePercentilesTable()
         End If
 
         'Now, write the distribution specific text.
@@ -298,8 +298,8 @@ Partial Public NotInheritable Class ReferenceIntervals
                     ComputeIntervals(1)
                 End If
                 If _tableHeight <> 0 Then
-                    ComputeIntervals2(0)
-                    ComputeIntervals2(1)
+                    WriteOneSidedNonparametricIntervals(0)
+                    WriteOneSidedNonparametricIntervals(1)
                 End If
                 If _marginRight <> 0 Then
                     Calculate(0)

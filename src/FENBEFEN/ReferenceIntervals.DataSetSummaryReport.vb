@@ -8,7 +8,7 @@ Partial Public NotInheritable Class ReferenceIntervals
 #End Region
 
 #Region "Main"
-    Private Sub BuildReport3()
+    Private Sub WriteNormalLimitsTable()
         Dim d As String
         Dim e() As Double
         Dim g As ReportTypes.RulerType

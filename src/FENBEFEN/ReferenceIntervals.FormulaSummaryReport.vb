@@ -3,7 +3,7 @@ Imports Reporting
 Namespace FENBEFEN
 Partial Public NotInheritable Class ReferenceIntervals
 
-    Private Sub BuildReport2()
+    Private Sub WritePercentilesTable()
         ' PRINTS THE TITLE LINES
 
         'Print title

@@ -8,7 +8,7 @@ Partial Public NotInheritable Class ReferenceIntervals
     '                       ****************************************************
 
 
-    Private Sub ComputeIntervals2(ByVal printOption As Integer)
+    Private Sub WriteOneSidedNonparametricIntervals(ByVal printOption As Integer)
         Dim lastCol As Integer
         Dim col As Integer
 
