@@ -49,7 +49,7 @@ Partial Public NotInheritable Class OutputFrm
         _isInitialized = True
     End Sub
 
-    Private Sub OnFormResize2(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+    Private Sub OnFormShown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
         ' Runs the same layout as Resize once the form first appears.
         LayoutControls(Me, New EventArgs())
     End Sub

@@ -313,9 +313,9 @@ Partial Friend NotInheritable Class ImportForm
                 If TypeOf e.EditingControl Is FpCombo Then
                     Dim index As Integer = DirectCast(e.EditingControl, FpCombo).SelectedIndex
                     ' The combo's SelectedIndex is cast directly to DataKind, so the combo items
-                    ' must stay in enum order. e.Column is 0-based, Show_Hide2 takes a 1-based
+                    ' must stay in enum order. e.Column is 0-based, ApplyColumnImportState takes a 1-based
                     ' column, and the column's current include flag is kept.
-                    Me.Show_Hide2(e.Column + 1, CellWriter.IsIncluded(CStr(FPSPreview_Sheet1.Columns(e.Column).Tag)), CType(index, DataTypes.DataKind), True)
+                    Me.ApplyColumnImportState(e.Column + 1, CellWriter.IsIncluded(CStr(FPSPreview_Sheet1.Columns(e.Column).Tag)), CType(index, DataTypes.DataKind), True)
                 End If
             End If
         End If

@@ -2,16 +2,16 @@ Namespace Reporting
 Partial Friend NotInheritable Class ImportForm
     Inherits Form
 
-    Private Sub OnEditorNotify2(ByVal sender As Object, ByVal e As FarPoint.Win.Spread.EditorNotifyEventArgs) Handles FPSPreview.EditChange
+    Private Sub OnImportCheckBoxEdit(ByVal sender As Object, ByVal e As FarPoint.Win.Spread.EditorNotifyEventArgs) Handles FPSPreview.EditChange
 
         If _hasHeaderRow Then
             ' Only checkbox edits in the top two rows toggle a column's import state.
             If e.Row <= 1 Then
                 If TypeOf e.EditingControl Is FarPoint.Win.FpCheckBox Then
                     Dim checkedValue As Boolean = CType(e.EditingControl, FarPoint.Win.FpCheckBox).Checked
-                    ' Sheet columns are 0-based but Show_Hide2 takes a 1-based column, hence
+                    ' Sheet columns are 0-based but ApplyColumnImportState takes a 1-based column, hence
                     ' the +1.
-                    Show_Hide2(e.Column + 1, checkedValue, CellWriter.GetColumnKind(CStr(FPSPreview_Sheet1.Columns(e.Column).Tag)), True)
+                    ApplyColumnImportState(e.Column + 1, checkedValue, CellWriter.GetColumnKind(CStr(FPSPreview_Sheet1.Columns(e.Column).Tag)), True)
                 End If
             End If
         End If
@@ -43,8 +43,8 @@ Partial Friend NotInheritable Class ImportForm
                 lastColumn = firstColumn + .Models.Selection(i - 1).ColumnCount - 1
                 For j As Integer = firstColumn To lastColumn
                     ' The +1 converts the 0-based sheet column to the 1-based column
-                    ' Show_Hide2 expects.
-                    Show_Hide2(j + 1, importSelected, CellWriter.GetColumnKind(CStr(.Columns(j).Tag)), True)
+                    ' ApplyColumnImportState expects.
+                    ApplyColumnImportState(j + 1, importSelected, CellWriter.GetColumnKind(CStr(.Columns(j).Tag)), True)
                 Next
             Next i
         End With

@@ -122,7 +122,7 @@ Partial Friend NotInheritable Class ImportForm
                 FPSPreview_Sheet1.Models.Selection.AddSelection(-1, 0, -1, 1)
                 FPSPreview.ShowActiveCell(FarPoint.Win.Spread.VerticalPosition.Top, FarPoint.Win.Spread.HorizontalPosition.Left)
                 For i = 1 To sv.ColumnCount
-                    Show_Hide2(i, CStr(sv.Columns(i - 1).Tag), False)
+                    ApplyColumnImportState(i, CStr(sv.Columns(i - 1).Tag), False)
                     For j = 1 To DefaultPreviewRows
                         If _cellValues(j, i) IsNot Nothing Then
                             ' Preview row j is sheet row j + 1, so preview row 1 lands on sheet
@@ -264,12 +264,12 @@ Partial Friend NotInheritable Class ImportForm
 
     End Sub
 
-    Private Sub Show_Hide2(ByVal i As Integer, ByVal s As String, ByVal bFirstTime As Boolean)
+    Private Sub ApplyColumnImportState(ByVal i As Integer, ByVal s As String, ByVal bFirstTime As Boolean)
         Dim bImport As Boolean
         Dim ct As FENBEFEN.Enums._DataType
         bImport = CellWriter.DataTypeCodeExists(s)
         ct = CellWriter.GetDataTypeCode(s)
-        Show_Hide2(i, bImport, ct, bFirstTime)
+        ApplyColumnImportState(i, bImport, ct, bFirstTime)
     End Sub
 
 
@@ -277,7 +277,7 @@ Partial Friend NotInheritable Class ImportForm
     ''' The Tag is written as the import flag, a separator, then the integer type code. The
     ''' one-string overload reads this format back.
     ''' </summary>
-    Private Sub Show_Hide2(ByVal i As Integer, ByVal bImport As Boolean, ByVal ct As DataTypes.DataKind, ByVal bFirstTime As Boolean)
+    Private Sub ApplyColumnImportState(ByVal i As Integer, ByVal bImport As Boolean, ByVal ct As DataTypes.DataKind, ByVal bFirstTime As Boolean)
         Dim fcn As FarPoint.Win.Spread.Column
         Dim ct_s As DataTypes.ColumnCellType
         Dim ct_m As ImportModels.NumericCellType
