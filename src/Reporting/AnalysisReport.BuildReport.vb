@@ -273,7 +273,7 @@ Partial Friend NotInheritable Class AnalysisReport
 		Bucket = Grids(12).ParagraphValues(0)
 		SectionCount = Grids(20).ParagraphValues(0)
 
-		' These four settings also trigger CalculateAllSections, vTable, HTable2 and vDRRSTable
+		' These four settings also trigger CalculateAllSections, vTable, WriteSensitivitySpecificityPlot and vDRRSTable
 		' later, and the flag is set before data preparation.
 		If (CBool((Grids(5).ParagraphValues(0) = 1) Or _
 			  (Grids(128).ParagraphValues(0) = 1) Or _
@@ -342,7 +342,7 @@ Partial Friend NotInheritable Class AnalysisReport
 		HeTestKind.Ptt.Line3b = StringTable.GetString(924)
 
 		If Grids(36).ParagraphValues(0) = 1 Then FillSummaryTable()
-		If Grids(37).ParagraphValues(0) = 1 Then BuildReport2()
+		If Grids(37).ParagraphValues(0) = 1 Then WriteClassificationTable()
 
 		' Summary and detail tables are skipped for model code 0, the only code under which base
 		' and extended terms are written.
@@ -523,7 +523,7 @@ Partial Friend NotInheritable Class AnalysisReport
 		End If
 
 		If Grids(128).ParagraphValues(0) = 1 Then vTable()
-		If Grids(138).ParagraphValues(0) = 1 Then HTable2()
+		If Grids(138).ParagraphValues(0) = 1 Then WriteSensitivitySpecificityPlot()
 		If Grids(139).ParagraphValues(0) = 1 Then vDRRSTable()
 
 		If Attempts > 0 Then

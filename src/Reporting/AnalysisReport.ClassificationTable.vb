@@ -1,7 +1,7 @@
 Namespace Reporting
     Partial Friend NotInheritable Class AnalysisReport
 
-        Private Sub BuildReport2()
+        Private Sub WriteClassificationTable()
             Dim columnFlags() As Integer
             Dim columnRuler As ReportTypes.RulerType
             Dim columnWidths() As Double

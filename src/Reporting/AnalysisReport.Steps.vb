@@ -58,7 +58,7 @@ Partial Friend NotInheritable Class AnalysisReport
     End Sub
 
     ''' <summary>Sensitivity and specificity of each group against the cutoff.</summary>
-    Private Sub HTable2()
+    Private Sub WriteSensitivitySpecificityPlot()
         LogLinearModelHelpers.WriteCutoffPlot(Parameters2, Function(sensitivity, specificity, cutoff) cutoff, Function(sensitivity, specificity) {sensitivity, specificity}, Parameters2.ReportData.VLab(Parameters2.targetVarIndex), Attempts, GroupNames)
     End Sub
 

@@ -177,7 +177,7 @@ Partial Friend NotInheritable Class AnalysisState
         Loop While state <= 1
     End Sub
 
-    Private Sub WriteReport3()
+    Private Sub WriteRunSummary()
         ReportSettings.PageLayout.OutputWidth = 17
         Heterogeneity.TitleRuler = _rulers(6)
         ReportPrinter.WriteTitleBlock(Heterogeneity)

@@ -89,7 +89,7 @@ Partial Friend NotInheritable Class AnalysisState
 
         ' Codes 1 and 3 give Means 1, codes 2 and 4 give Means 2, and 1 and 2 also show group
         ' statistics. Any other code gives Means 0. That suppresses the summary and detail sheets
-        ' and allows WriteReport2.
+        ' and allows WriteModelTermsTable.
         Select Case HeEntries(211).ParagraphValues(0)
             Case 1
                 _model.Means = 1
@@ -351,9 +351,9 @@ Partial Friend NotInheritable Class AnalysisState
 
         'Output the report sections
         If HeEntries(196).ParagraphValues(0) <> 0 Then
-            WriteReport3()
+            WriteRunSummary()
         End If
-        ' Summary and detail sheets need Means to be nonzero, and WriteReport2 below needs it to
+        ' Summary and detail sheets need Means to be nonzero, and WriteModelTermsTable below needs it to
         ' be 0.
         If (HeEntries(30).ParagraphValues(0) <> 0) And Not (_model.Means = 0) Then
             WriteSummarySheet()
@@ -369,7 +369,7 @@ Partial Friend NotInheritable Class AnalysisState
         End If
         If _model.Means = 0 Then
             If HeEntries(197).ParagraphValues(0) = 1 Then
-                WriteReport2()
+                WriteModelTermsTable()
             End If
         End If
 

@@ -4,7 +4,7 @@ Option Explicit On
 Namespace Reporting
     Partial Friend NotInheritable Class AnalysisState
 
-        Private Sub WriteReport2()
+        Private Sub WriteModelTermsTable()
 
             Dim termIndex As Integer
 
