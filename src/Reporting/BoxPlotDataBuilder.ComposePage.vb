@@ -57,7 +57,7 @@ Partial Friend NotInheritable Class BoxPlotDataBuilder
 
         If Parameters(124).ParagraphValues(0) <> 0 Then WriteTable()
 
-        If Parameters(125).ParagraphValues(0) <> 0 Then BuildReport3()
+        If Parameters(125).ParagraphValues(0) <> 0 Then WriteTermSetTests()
 
         If FirstNoteCount > 0 Then
             ' Every note block sets FirstSectionTitle before its ResolveSettings call, and new
@@ -70,7 +70,7 @@ Partial Friend NotInheritable Class BoxPlotDataBuilder
         ' itself is off.
         If _sections2(0).ShowReport <> 0 Then
             WriteReport()
-            If _sections2(0).ShowDetail <> 0 Then WriteReport3()
+            If _sections2(0).ShowDetail <> 0 Then WriteFactorLimitsTable()
         End If
 
         If RightCount > 0 Then
@@ -81,7 +81,7 @@ Partial Friend NotInheritable Class BoxPlotDataBuilder
         ' The summary follows the same rule and is only written when option 220 is on.
         If Parameters(220).ParagraphValues(0) <> 0 Then
             RenderReport()
-            If _sections2(0).ShowSummary <> 0 Then WriteReport2()
+            If _sections2(0).ShowSummary <> 0 Then WriteGroupMeansTable()
         End If
 
         If IntervalCount > 0 Then
@@ -115,7 +115,7 @@ Partial Friend NotInheritable Class BoxPlotDataBuilder
                 End If
         End Select
 
-        If Parameters(255).ParagraphValues(0) <> 0 Then BuildReport2()
+        If Parameters(255).ParagraphValues(0) <> 0 Then WriteNormalityReport()
 
         If NumberCases > 0 Then
             _document.FirstSectionTitle = 1

@@ -1,7 +1,7 @@
 Namespace Reporting
 Partial Friend NotInheritable Class BoxPlotDataBuilder
 
-	Private Sub WriteReport3()
+	Private Sub WriteFactorLimitsTable()
 		If _sections2(0).MCnt = 0 Then Exit Sub
 		If _sections2(0).TRep = 0 Then Exit Sub
 		Dim Repeats, NumRws As Integer

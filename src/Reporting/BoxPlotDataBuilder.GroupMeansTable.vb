@@ -7,7 +7,7 @@ Namespace Reporting
         ''' its limit, then adds the closing block note and the mode lines. Nothing at all is
         ''' written, notes included, when section 0 has no groups or a zero RegioMult.
         ''' </summary>
-        Private Sub WriteReport2()
+        Private Sub WriteGroupMeansTable()
 
             If _sections2(0).NumBaseX = 0 Then Exit Sub
             If _sections2(0).RegioMult = 0 Then Exit Sub

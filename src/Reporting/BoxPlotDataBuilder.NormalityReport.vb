@@ -15,7 +15,7 @@ Partial Friend NotInheritable Class BoxPlotDataBuilder
     ''' Writes the normality report: the heading, the alpha note, then five test rows in a fixed
     ''' order, each with its statistic, probability and verdict.
     ''' </summary>
-    Private Sub BuildReport2()
+    Private Sub WriteNormalityReport()
         'This creates report that is displayed on the screen
         Dim Ruler As ReportTypes.RulerType
 

@@ -2,7 +2,7 @@ Namespace Reporting
 
     Partial Friend NotInheritable Class BoxPlotDataBuilder
 
-        Private Sub BuildReport3()
+        Private Sub WriteTermSetTests()
             Dim ResponseIndex As Integer
             Dim EffectIndex As Integer
             Dim TermNumber As Integer

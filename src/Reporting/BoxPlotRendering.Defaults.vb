@@ -137,14 +137,14 @@ Partial Module BoxPlotRendering
     ''' A line of width 1 in one color, per group when formatted by group. It is left inactive: the
     ''' legend lists a connecting line only once it is made active.
     ''' </summary>
-    Private Sub Lines_SetLineBox1(ByVal direction As _LineDirection, ByVal source As _ObjectFormatSource, ByVal lineColor As Color, ByRef line As ScatterPlots.LineType)
+    Private Sub InitLineFromSource(ByVal direction As _LineDirection, ByVal source As _ObjectFormatSource, ByVal lineColor As Color, ByRef line As ScatterPlots.LineType)
         line.Active = 0
         line.Line.Defaults(If(source = _ObjectFormatSource.Group, _ObjectNumType.Group, _ObjectNumType.One), direction, 1, lineColor)
         line.Line.FormatSource = source
     End Sub
 
     Private Sub InitLine(ByVal direction As _LineDirection, ByVal lineColor As Color, ByRef line As ScatterPlots.LineType)
-        Lines_SetLineBox1(direction, _ObjectFormatSource.SingleBase, lineColor, line)
+        InitLineFromSource(direction, _ObjectFormatSource.SingleBase, lineColor, line)
     End Sub
 
     ''' <summary>
@@ -246,8 +246,8 @@ Partial Module BoxPlotRendering
             .ShowRawSymbol = 0
             .JitterRawData = 0
             .RawDataPercentJitter = 50
-            Lines_SetLineBox1(_LineDirection.Diagonal, source, Color.Black, .Border)
-            Lines_SetLineBox1(_LineDirection.Vertical, source, Color.Black, .Line)
+            InitLineFromSource(_LineDirection.Diagonal, source, Color.Black, .Border)
+            InitLineFromSource(_LineDirection.Vertical, source, Color.Black, .Line)
             .Fill.Defaults(_ObjectNumType.Group, source, Color.LightBlue, 0)
         End With
     End Sub
@@ -271,7 +271,7 @@ Partial Module BoxPlotRendering
             .ShowDensity = 0
             .ShowFill = 0
             .ShowBorder = 1
-            Lines_SetLineBox1(_LineDirection.Diagonal, source, Color.Black, .Border)
+            InitLineFromSource(_LineDirection.Diagonal, source, Color.Black, .Border)
             .Fill.Defaults(_ObjectNumType.Group, source, Color.LightBlue, 0)
         End With
     End Sub
@@ -299,7 +299,7 @@ Partial Module BoxPlotRendering
             .ShowBorder = 1
             .ShowFill = 1
             .ShowHisto = 1
-            Lines_SetLineBox1(_LineDirection.Diagonal, source, Color.Black, .Border)
+            InitLineFromSource(_LineDirection.Diagonal, source, Color.Black, .Border)
             .Fill.Defaults(_ObjectNumType.Group, source, Color.LightSteelBlue, 0)
         End With
     End Sub

@@ -220,35 +220,35 @@ Partial Friend Module BoxPlotRendering
             ' GroupHandle.
             Box.Side(0).BoxFill.Defaults(Enums._ObjectNumType.Group, GroupHandle, System.Drawing.Color.Yellow, 0)
             Box.Side(1).BoxFill.Defaults(Enums._ObjectNumType.Group, GroupHandle, System.Drawing.Color.LimeGreen, 0)
-            Call Lines_SetLineBox1(Enums._LineDirection.Diagonal, Enums._ObjectFormatSource.SingleBase, System.Drawing.Color.Black, Box.Side(0).BorderLine)
-            Call Lines_SetLineBox1(Enums._LineDirection.Diagonal, Enums._ObjectFormatSource.SingleBase, System.Drawing.Color.Black, Box.Side(1).BorderLine)
+            Call InitLineFromSource(Enums._LineDirection.Diagonal, Enums._ObjectFormatSource.SingleBase, System.Drawing.Color.Black, Box.Side(0).BorderLine)
+            Call InitLineFromSource(Enums._LineDirection.Diagonal, Enums._ObjectFormatSource.SingleBase, System.Drawing.Color.Black, Box.Side(1).BorderLine)
 
 
-            Call Lines_SetLineBox1(Enums._LineDirection.Horizontal, Enums._ObjectFormatSource.SingleBase, System.Drawing.Color.Black, Box.Side(0).Crossbar)
-            Call Lines_SetLineBox1(Enums._LineDirection.Horizontal, Enums._ObjectFormatSource.SingleBase, System.Drawing.Color.Black, Box.Side(1).Crossbar)
-            Call Lines_SetLineBox1(Enums._LineDirection.Horizontal, Enums._ObjectFormatSource.SingleBase, System.Drawing.Color.Black, MedianLine)
+            Call InitLineFromSource(Enums._LineDirection.Horizontal, Enums._ObjectFormatSource.SingleBase, System.Drawing.Color.Black, Box.Side(0).Crossbar)
+            Call InitLineFromSource(Enums._LineDirection.Horizontal, Enums._ObjectFormatSource.SingleBase, System.Drawing.Color.Black, Box.Side(1).Crossbar)
+            Call InitLineFromSource(Enums._LineDirection.Horizontal, Enums._ObjectFormatSource.SingleBase, System.Drawing.Color.Black, MedianLine)
 
 
-            Call Lines_SetLineBox1(Enums._LineDirection.Vertical, Enums._ObjectFormatSource.SingleBase, System.Drawing.Color.Black, Box.Side(0).Whisker)
-            Call Lines_SetLineBox1(Enums._LineDirection.Vertical, Enums._ObjectFormatSource.SingleBase, System.Drawing.Color.Black, Box.Side(1).Whisker)
+            Call InitLineFromSource(Enums._LineDirection.Vertical, Enums._ObjectFormatSource.SingleBase, System.Drawing.Color.Black, Box.Side(0).Whisker)
+            Call InitLineFromSource(Enums._LineDirection.Vertical, Enums._ObjectFormatSource.SingleBase, System.Drawing.Color.Black, Box.Side(1).Whisker)
 
-            Call Lines_SetLineBox1(Enums._LineDirection.Vertical, Enums._ObjectFormatSource.SingleBase, System.Drawing.Color.Black, Box.Side(0).ConnectWithin)
-            Call Lines_SetLineBox1(Enums._LineDirection.Vertical, Enums._ObjectFormatSource.SingleBase, System.Drawing.Color.Black, Box.Side(1).ConnectWithin)
-            Call Lines_SetLineBox1(Enums._LineDirection.Vertical, Enums._ObjectFormatSource.SingleBase, System.Drawing.Color.Black, Box.ConnectWithin50)
-            Call Lines_SetLineBox1(Enums._LineDirection.Vertical, Enums._ObjectFormatSource.SingleBase, System.Drawing.Color.Black, Box.ConnectWithinMeans)
+            Call InitLineFromSource(Enums._LineDirection.Vertical, Enums._ObjectFormatSource.SingleBase, System.Drawing.Color.Black, Box.Side(0).ConnectWithin)
+            Call InitLineFromSource(Enums._LineDirection.Vertical, Enums._ObjectFormatSource.SingleBase, System.Drawing.Color.Black, Box.Side(1).ConnectWithin)
+            Call InitLineFromSource(Enums._LineDirection.Vertical, Enums._ObjectFormatSource.SingleBase, System.Drawing.Color.Black, Box.ConnectWithin50)
+            Call InitLineFromSource(Enums._LineDirection.Vertical, Enums._ObjectFormatSource.SingleBase, System.Drawing.Color.Black, Box.ConnectWithinMeans)
             ' With one factor the between-group lines share one format. With more factors each
             ' group supplies its own. All connecting lines start hidden except the between-50 line
             ' for means input.
             If NumFactors = 1 Then
-                Call Lines_SetLineBox1(Enums._LineDirection.Vertical, Enums._ObjectFormatSource.SingleBase, System.Drawing.Color.Black, Box.Side(0).ConnectBetween)
-                Call Lines_SetLineBox1(Enums._LineDirection.Vertical, Enums._ObjectFormatSource.SingleBase, System.Drawing.Color.Black, Box.Side(1).ConnectBetween)
-                Call Lines_SetLineBox1(Enums._LineDirection.Vertical, Enums._ObjectFormatSource.SingleBase, System.Drawing.Color.Black, Box.ConnectBetween50)
-                Call Lines_SetLineBox1(Enums._LineDirection.Vertical, Enums._ObjectFormatSource.SingleBase, System.Drawing.Color.Black, Box.ConnectBetweenMeans)
+                Call InitLineFromSource(Enums._LineDirection.Vertical, Enums._ObjectFormatSource.SingleBase, System.Drawing.Color.Black, Box.Side(0).ConnectBetween)
+                Call InitLineFromSource(Enums._LineDirection.Vertical, Enums._ObjectFormatSource.SingleBase, System.Drawing.Color.Black, Box.Side(1).ConnectBetween)
+                Call InitLineFromSource(Enums._LineDirection.Vertical, Enums._ObjectFormatSource.SingleBase, System.Drawing.Color.Black, Box.ConnectBetween50)
+                Call InitLineFromSource(Enums._LineDirection.Vertical, Enums._ObjectFormatSource.SingleBase, System.Drawing.Color.Black, Box.ConnectBetweenMeans)
             Else
-                Call Lines_SetLineBox1(Enums._LineDirection.Vertical, Enums._ObjectFormatSource.Group, System.Drawing.Color.Black, Box.Side(0).ConnectBetween)
-                Call Lines_SetLineBox1(Enums._LineDirection.Vertical, Enums._ObjectFormatSource.Group, System.Drawing.Color.Black, Box.Side(1).ConnectBetween)
-                Call Lines_SetLineBox1(Enums._LineDirection.Vertical, Enums._ObjectFormatSource.Group, System.Drawing.Color.Black, Box.ConnectBetween50)
-                Call Lines_SetLineBox1(Enums._LineDirection.Vertical, Enums._ObjectFormatSource.Group, System.Drawing.Color.Black, Box.ConnectBetweenMeans)
+                Call InitLineFromSource(Enums._LineDirection.Vertical, Enums._ObjectFormatSource.Group, System.Drawing.Color.Black, Box.Side(0).ConnectBetween)
+                Call InitLineFromSource(Enums._LineDirection.Vertical, Enums._ObjectFormatSource.Group, System.Drawing.Color.Black, Box.Side(1).ConnectBetween)
+                Call InitLineFromSource(Enums._LineDirection.Vertical, Enums._ObjectFormatSource.Group, System.Drawing.Color.Black, Box.ConnectBetween50)
+                Call InitLineFromSource(Enums._LineDirection.Vertical, Enums._ObjectFormatSource.Group, System.Drawing.Color.Black, Box.ConnectBetweenMeans)
             End If
             Box.Side(0).ShowConnectBetween = 0
             Box.Side(1).ShowConnectBetween = 0
