@@ -89,7 +89,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
     ''' The steps run in a fixed order: title ruler, bold ruler, then non-bold for the underlined
     ''' first heading row, and the normal ruler last so data rows print unformatted.
     ''' </summary>
-    Private Sub WriteHeader2()
+    Private Sub WriteDocumentHeader()
         HeSeriesData.TitleRuler = Rulers(6)
         ReportPrinter.WriteTitleBlock(HeSeriesData)
         ReportPrinter.ApplyTabStops(Rulers(1), HeSeriesData) '     BOLD.RST
@@ -135,7 +135,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
         For Channel = 1 To SortMode
             If ZoneIndices(Channel) > -1 Then
                 SampleEnd = SampleEnd + 1
-                If SampleEnd = 1 Then WriteHeader2()                     ' PRINT HEADINGS
+                If SampleEnd = 1 Then WriteDocumentHeader()                     ' PRINT HEADINGS
                 '                 * GET X TITLE (FIRST ENTRY OF ARRAY)
                 If RowCount = -1 Then
                     If Lane Then

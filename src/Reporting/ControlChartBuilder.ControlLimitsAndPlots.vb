@@ -103,7 +103,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
         Next
     End Sub
 
-    Private Sub ComputeControlLimits2()
+    Private Sub ComputeXbarLimits()
         ' Specification limits are passed with the bounds as they stand before the subgroup loop
         ' widens them. The upper one is used only when its flag is exactly -1, the lower one on
         ' any nonzero flag.

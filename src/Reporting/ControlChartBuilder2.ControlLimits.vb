@@ -111,7 +111,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
     ''' <summary>
     ''' Calculates the limits of the chart
     ''' </summary>
-    Private Sub ComputeLimits2()
+    Private Sub ComputeXbarLimits()
         ' Spec limits reach Fall and Rise before the loop, which can only push Fall down and Rise
         ' up.
         If _chartParams.showspecs = 1 Then

@@ -755,7 +755,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
         ' Limits are computed for ChartType 1, then for ChartType 0. CountExceptions follows each
         ' pass so it works on that pass's limits.
         _chartParams.ChartType = 1
-        ComputeLimits2()
+        ComputeXbarLimits()
         CountExceptions()
         _chartParams.ChartType = 0
         ComputeControlLimits()

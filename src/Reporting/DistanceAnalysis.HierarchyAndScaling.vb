@@ -344,7 +344,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
 
     Private Sub ComputeNorms()
 
-        ComputeNorms2()
+        ComputeConfigurationDistances()
 
         ' BuildHierarchy replaces _clusterHeights with fitted values, so it must run before the
         ' sums below.

@@ -156,13 +156,13 @@ Partial Friend NotInheritable Class DistanceAnalysis
     End Sub
     '
     '***************************************************************************************************
-    '   ComputeNorms2
+    '   ComputeConfigurationDistances
     '
     '   **Purpose: Compute the distances between the configured points in sorted order and count
     '              the pairs that do not decrease.
     '***************************************************************************************************
     '
-    Private Sub ComputeNorms2()
+    Private Sub ComputeConfigurationDistances()
         _dataRows = 0
         _dataColumns = 0
         For _columnCursor = 1 To SignificantDigits

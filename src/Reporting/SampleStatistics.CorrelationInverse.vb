@@ -141,7 +141,7 @@ Partial Friend NotInheritable Class SampleStatistics
         Next
     End Sub
 
-    Private Sub InitializeRulers2()
+    Private Sub WriteOrderTableHeader()
 
         'Titles for the summary (or first) level results
         ReportTable.TitleRuler = Rulers(6)
@@ -193,7 +193,7 @@ Partial Friend NotInheritable Class SampleStatistics
             'during the last iteration.
             If NeedsNewSection = 1 Then
                 ' This clears NeedsNewSection, so titles repeat only after a full page.
-                InitializeRulers2()
+                WriteOrderTableHeader()
             End If
             ' Dimension array Extras() and write the row values to it.
             ReDim Extras(4)

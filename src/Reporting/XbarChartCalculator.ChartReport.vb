@@ -5,7 +5,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
     ''' Writes the notes, then draws the charts chosen in _parameters when Priority is 2, then
     ''' builds one section per bin, and always reserves the remaining section slots at the end.
     ''' </summary>
-    Private Sub BuildReport2()
+    Private Sub WriteChartReport()
         Dim k As Integer
         Dim ChartEndLabel As String
         Dim nArray() As Double

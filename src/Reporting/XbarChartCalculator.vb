@@ -595,7 +595,7 @@ Namespace Reporting
                 GoTo ShowError
             End If
 
-            Call BuildReport2()
+            Call WriteChartReport()
             ' Clear the first-pass title so that methods 0–3 with multi-column input leave it
             ' empty instead of reusing it.
             Title = ""
@@ -772,7 +772,7 @@ Namespace Reporting
             End If
 
             Call FillBarValues()
-            Call BuildReport2()
+            Call WriteChartReport()
             Call _panel.WriteProcSettingsReport(1, HeadKind)
 
 SubExit:
