@@ -403,7 +403,7 @@ Namespace Reporting
             End If
 
             If _chartSeries(26).pDataValue(0) <> 0 Then
-                BuildReport2()
+                WriteCoxSnellDevianceTable()
             End If
 
             If _chartSeries(29).pDataValue(0) <> 0 Then

@@ -12,7 +12,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
 
 '   Routines in this part:
 '       WriteResidualTable()
-'       BuildReport2()
+'       WriteCoxSnellDevianceTable()
 
 
 '=======================================================================================================
@@ -111,10 +111,10 @@ Partial Friend NotInheritable Class CoxReportBuilder
     End Sub  'WriteResidualTable
 
 '=======================================================================================================
-'   Routine: BuildReport2()
+'   Routine: WriteCoxSnellDevianceTable()
 '   Purpose: This section does the residual table.
 '=======================================================================================================
-    Private Sub BuildReport2()
+    Private Sub WriteCoxSnellDevianceTable()
 
         ReportSettings.PageLayout.OutputWidth = 7 + _analysis.RowCount
         ReportPrinter.AddSectionEntry(39, 39, _sectionCount, _sections)
@@ -199,7 +199,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
         ReportPrinter.WriteBlankLine(_document)
 
         Return
-    End Sub  'BuildReport2
+    End Sub  'WriteCoxSnellDevianceTable
 
 #End Region
 End Class

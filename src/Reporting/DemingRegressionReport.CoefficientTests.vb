@@ -105,7 +105,7 @@ Namespace Reporting
 
                 ReportSettings.PageLayout.OutputWidth = 10
                 Document.FirstSectionTitle = 1
-                WriteRegressionSummary2(d)
+                WriteObservationsHeader(d)
 
                 ' The array is sized once, outside the loop. Cell 7 is set only for Deming fits,
                 ' so for other kinds it stays empty on every row.
@@ -113,7 +113,7 @@ Namespace Reporting
                 For i = 1 To CInt(.N)
                     ' Once the current page is past PageLimit, the summary heading is written
                     ' again before the next row.
-                    If ReportSettings.PageLayout.CurrentPage > ReportSettings.PageLayout.PageLimit Then WriteRegressionSummary2(d)
+                    If ReportSettings.PageLayout.CurrentPage > ReportSettings.PageLayout.PageLimit Then WriteObservationsHeader(d)
                     RowValues(1) = .Row(i)
                     RowValues(2) = ValueFormatter.FormatValue(.XData(i), DecimalFormat.Mean)
                     RowValues(3) = ValueFormatter.FormatValue(.YData(i), DecimalFormat.Mean)

@@ -62,7 +62,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
         ' change them.
         ReportSettings.PageLayout.OutputWidth = 10
         Document.FirstSectionTitle = 1
-        Call WriteGroupHeader2(d)
+        Call WriteResidualsHeader(d)
 
         Dim ind As Int32
         ' Slots 1 to 7 hold the seven columns, and slot 0 is not used. With N = 0 the loop body
@@ -72,7 +72,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
             'If the next value in the table will overlap the bottom margin then draw a grouping level header
             'and continue the group tabel on the next page.
             If ReportSettings.PageLayout.CurrentPage > ReportSettings.PageLayout.PageLimit Then
-                Call WriteGroupHeader2(d)
+                Call WriteResidualsHeader(d)
             End If
             RowValues(1) = Regression.Group(d).Row(ind)
             RowValues(2) = ValueFormatter.FormatValue(Regression.Group(d).XData(ind), DecimalFormat.Mean)
@@ -97,7 +97,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
     ''' rebuilds the title block, tab stops and header lines, and ends with formatting set back to
     ''' 0, 0 for the data rows.
     ''' </summary>
-    Private Sub WriteGroupHeader2(ByVal d As Int32)
+    Private Sub WriteResidualsHeader(ByVal d As Int32)
         '-----------------------------------------------------------------------------------------------
         'Purpose: Writing SubHeader
         'Inputs:  d, group number

@@ -12,7 +12,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
 	''' <summary>
 	''' Writes only the headings of the summary table; no data rows follow here.
 	''' </summary>
-	Private Sub WriteRegressionSummary2(ByVal GrpNum As Integer)
+	Private Sub WriteObservationsHeader(ByVal GrpNum As Integer)
 		Document.TitleRuler = Rulers(1)
 		ReportPrinter.WriteTitleBlock(Document)
 		ReportPrinter.ApplyTabStops(Rulers(5), Document)
