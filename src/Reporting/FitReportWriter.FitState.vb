@@ -35,7 +35,7 @@ Namespace Reporting
             d.PrecDbl = 1.192093E-07
             d.MaxBetas = 99
             ' BetaName, TermName, the bounds and both beta arrays share the MaxBetas bound.
-            ' BuildModelEquation2 writes to index NumXs + 1, so no more than 98 terms can be
+            ' BuildModelText writes to index NumXs + 1, so no more than 98 terms can be
             ' selected.
             ReDim d.BetaName(d.MaxBetas)
             ReDim d.TermName(d.MaxBetas)
@@ -52,7 +52,7 @@ Namespace Reporting
             d.FuncSym(3) = StringTable.GetString(924275)
             d.FuncSym(4) = StringTable.GetString(924294)
             d.FuncSym(5) = StringTable.GetString(924305)
-            ' This is the same string id that BuildModelEquation2 passes as the third argument to
+            ' This is the same string id that BuildModelText passes as the third argument to
             ' ResolveLabel.
             d.FuncSym(6) = StringTable.GetString(3922)
             d.FuncSym(7) = StringTable.GetString(935542)
@@ -108,7 +108,7 @@ Namespace Reporting
         ''' Rebuilds BetaName, TermName, Model1 and the Mdl, Mdl0 and Model texts from the selected
         ''' terms. If ModelClass matches no case, nothing is changed.
         ''' </summary>
-        Private Sub BuildModelEquation2(ByRef d As FitModels.CFitType)
+        Private Sub BuildModelText(ByRef d As FitModels.CFitType)
 
             'Local variables
             Dim XfrmT, XfrmN As String

@@ -4,7 +4,7 @@ Imports RENLEVO1.CGlobal
 Namespace Reporting
 Partial Friend NotInheritable Class FitReportWriter
 
-    Private Sub FitModel2( _
+    Private Sub SolveRegression( _
                ByRef d As FitModels.CFitType)
 
 

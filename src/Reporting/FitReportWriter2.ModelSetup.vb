@@ -1,6 +1,6 @@
 Namespace Reporting
 Partial Friend NotInheritable Class FitReportWriter2
-    Private Sub InitializeFit2(ByRef d As FitModels.CFitType)
+    Private Sub ConfigureFit(ByRef d As FitModels.CFitType)
         
         LoadFormatsAndVariables(d)
         d.FPT.YVar = d.YVar

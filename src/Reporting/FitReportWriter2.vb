@@ -170,7 +170,7 @@ Partial Friend NotInheritable Class FitReportWriter2
                         .Id = 0
                     End With
                     InitializeFitArrays(fits(modelNo))
-                    InitializeFit2(fits(modelNo))
+                    ConfigureFit(fits(modelNo))
                     ' The first model whose step sets FormError stops the whole run, and no later
                     ' model is fitted or reported.
                     If fits(modelNo).FormError IsNot Nothing Then
@@ -184,7 +184,7 @@ Partial Friend NotInheritable Class FitReportWriter2
                         GoTo Completed
                     End If
 
-                    ComputeResiduals2(fits(modelNo))
+                    PrepareFitDataAndRange(fits(modelNo))
                     If fits(modelNo).FormError IsNot Nothing Then
                         errorText = fits(modelNo).FormError
                         GoTo Completed
@@ -343,7 +343,7 @@ Partial Friend NotInheritable Class FitReportWriter2
                     GoTo Completed
                 End If
 
-                ComputeResiduals2(fits(best))
+                PrepareFitDataAndRange(fits(best))
                 If fits(best).FormError IsNot Nothing Then
                     errorText = fits(best).FormError
                     GoTo Completed
@@ -542,7 +542,7 @@ Completed:
     ''' Prepares the transformed and raw data for a fit and reads its time range from Cells(67). An
     ''' error row reported by the preparation becomes FormError, taken from Names.
     ''' </summary>
-    Private Sub ComputeResiduals2(ByRef fit As FitModels.CFitType)
+    Private Sub PrepareFitDataAndRange(ByRef fit As FitModels.CFitType)
         'quick check for no time data for reexpressing data
         Dim errorRow As Integer
         Dim values(ReportSettings.ActiveSkin) As Object
