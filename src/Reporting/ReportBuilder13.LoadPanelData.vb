@@ -298,7 +298,7 @@ Partial Friend NotInheritable Class ReportBuilder13
         NoteWriter.AppendText(MainPanel.RichTextBox_Notes, StringTable.GetString(852774))
         ' Each fit reports failure through a non-empty Data.Model. The labels are assigned between
         ' the two fits.
-        FitModel2()
+        FitFullModel()
         If Len(Data.Model) > 0 Then GoTo ErrTrap
 
         ModelUtilities2.AssignFactorLabels(Data.ModelType.NoInt, Data.Attempts, Data.Rounds, Data.ModelType)

@@ -2,7 +2,7 @@ Namespace Reporting
 Partial Friend NotInheritable Class ReportBuilder13
 
     ' Setup the run.
-    Private Sub FitModel2()
+    Private Sub FitFullModel()
         ' Compute N, Sums, and Sums of Squares
 
         ' Initialize Sums

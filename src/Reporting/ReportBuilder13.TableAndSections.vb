@@ -52,7 +52,7 @@ Partial Friend NotInheritable Class ReportBuilder13
         End If
     End Sub
 #Region "Raw Data Layout Subroutines"
-    Private Sub WriteHeader2()
+    Private Sub WriteStoredColumnsHeader()
 
         'Heading of Raw Data Layout
 
@@ -91,7 +91,7 @@ Partial Friend NotInheritable Class ReportBuilder13
         For ColumnIndex = 1 To Data.Storage.NumSV
             If Data.Storage.SV(ColumnIndex).Active = 1 Then
                 If _linesOnPage = 0 Then
-                    WriteHeader2()
+                    WriteStoredColumnsHeader()
                 End If
                 ' Index 0 is unused. Element 3 stays Nothing for a single-column variable, so that
                 ' cell is blank.

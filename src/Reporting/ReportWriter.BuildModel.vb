@@ -326,7 +326,7 @@ Partial Friend NotInheritable Class ReportWriter
         ReportSettings.PageLayout.PageBreakFlag = 0
         If _dataColumns(196).ParagraphValues(0) <> 0 Then WriteSummaryPage()
 
-        If _dataColumns(20).ParagraphValues(0) <> 0 Then BuildReport2()
+        If _dataColumns(20).ParagraphValues(0) <> 0 Then WriteLikelihoodTable()
         If _dataColumns(19).ParagraphValues(0) <> 0 Then WriteVariableRows()
         If _dataColumns(30).ParagraphValues(0) <> 0 And (_model.Shift <> 0) Then WriteSummaryReport()
         If _dataColumns(31).ParagraphValues(0) <> 0 And (_model.Shift <> 0) Then WriteDetailReport()

@@ -4,7 +4,7 @@ Namespace Reporting
         ''' <summary>
         ''' Prints the Report, given the essential data has been saved.
         ''' </summary>
-        Private Sub BuildReport2()
+        Private Sub WriteLikelihoodTable()
             'Set up some general styles
             ReportSettings.PageLayout.OutputWidth = 14
 
