@@ -528,7 +528,7 @@ Partial Friend NotInheritable Class ReportBuilder19
         NoteWriter.AppendText(_notesPanel.RichTextBox_Notes, StringTable.GetString(809094))
         If _chartItems(196).Values(0) <> 0 Then BuildSummaryPage()
 
-        If _chartItems(101).Values(0) <> 0 Then BuildReport2()
+        If _chartItems(101).Values(0) <> 0 Then WriteRatioSection()
 
         ' These two sections need an interaction level, while the 197 and 198 sections run only
         ' without one.

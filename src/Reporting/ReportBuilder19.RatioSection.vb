@@ -4,7 +4,7 @@ Option Explicit On
 Namespace Reporting
     Partial Friend NotInheritable Class ReportBuilder19
 
-        Private Sub BuildReport2()
+        Private Sub WriteRatioSection()
             Dim nullText As String
             Dim testLabel As String
             Dim ruler As ReportTypes.RulerType

@@ -2,7 +2,7 @@ Namespace Reporting
 Partial Friend NotInheritable Class ReportBuilder8
 
     'Procedure to Print Output after successful run.
-    Private Sub WriteReport2()
+    Private Sub WriteAnovaTable()
         Dim x As Integer
 
         ' When Notes is nonzero the output is 17 wide, otherwise 12. The notes section below is

@@ -5,7 +5,7 @@ Partial Friend NotInheritable Class ReportBuilder8
     ''' Writes the correlation section: a header, Pearson and Spearman estimates, confidence limits,
     ''' t-values and probabilities, then optional notes.
     ''' </summary>
-    Private Sub WriteReport3()
+    Private Sub WriteCorrelationSection()
         RegressionMethods.ComputeSpearmanCorrelation(CInt(_regression.N), _regression.WP, DataY, DataRanks, DataX, _regression.Spearman)
         ' Notes = 0 gives width 14. Any other value gives width 33, but only Notes = 1 appends the
         ' notes at the end.

@@ -6,7 +6,7 @@ Namespace Reporting
         ''' IsCompact picks a single-test layout (0) or a layout that adds a second test against
         ''' Amount (any other value).
         ''' </summary>
-        Private Sub BuildReport6()
+        Private Sub WriteCorrelationTest()
 
             ReportSettings.PageLayout.OutputWidth = 8
             [Step] = 0

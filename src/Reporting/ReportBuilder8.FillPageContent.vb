@@ -37,11 +37,11 @@ Partial Friend NotInheritable Class ReportBuilder8
         End If
 
         If (_cells(18).Values(0) <> 0) Then
-            Call BuildReport2()
+            Call WriteDescriptiveStatistics()
         End If
 
         If (_cells(21).Values(0) <> 0) Then
-            Call BuildReport3()
+            Call WriteParameterTable()
         End If
 
         ' Active is re-read from cell 6 on every call, so an earlier run's setting never carries
@@ -70,15 +70,15 @@ Partial Friend NotInheritable Class ReportBuilder8
         End If
 
         If _cells(160).Values(0) <> 0 Then
-            BuildReport6()
+            WriteCorrelationTest()
         End If
 
         If _cells(161).Values(0) <> 0 Then
-            Call BuildReport4()
+            Call WriteSpearmanTest()
         End If
 
         If (_cells(162).Values(0) <> 0) Then
-            Call BuildReport5()
+            Call WriteKendallTauTest()
         End If
 
         ' This plot group is laid out only when its count is positive. It is placed after the
@@ -92,7 +92,7 @@ Partial Friend NotInheritable Class ReportBuilder8
         End If
 
         If (_cells(22).Values(0) <> 0) Then
-            Call WriteReport2()
+            Call WriteAnovaTable()
         End If
 
         If (_cells(20).Values(0) <> 0) Then
@@ -110,7 +110,7 @@ Partial Friend NotInheritable Class ReportBuilder8
         End If
 
         If (_cells(26).Values(0) <> 0) Then
-            Call WriteReport4()
+            Call WritePressTable()
         End If
 
         ' WriteDiagnosticRows reads the shared _labelCount, so it must be set right before each

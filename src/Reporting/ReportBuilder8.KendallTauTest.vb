@@ -1,7 +1,7 @@
 Namespace Reporting
     Partial Friend NotInheritable Class ReportBuilder8
 
-        Private Sub BuildReport5()
+        Private Sub WriteKendallTauTest()
             ' Bias and Bottom are read by both branches below, so this call must come before them.
             RegressionMethods.ComputeKendallTau(CInt(_regression.N), DataY, DataRanks, Bias, Bottom)
 

@@ -5,7 +5,7 @@ Partial Friend NotInheritable Class ReportBuilder8
     ''' Writes the parameter table (intercept and slope), the alternative slope estimates and a
     ''' one-line summary of the fitted equation.
     ''' </summary>
-    Private Sub BuildReport3()
+    Private Sub WriteParameterTable()
 
         ' The table is set wider when Notes is nonzero than when it is 0.
         If _regression.Notes = 0 Then

@@ -1,7 +1,7 @@
 Namespace Reporting
 	Partial Friend NotInheritable Class ReportBuilder8
 
-		Private Sub WriteReport4()
+		Private Sub WritePressTable()
 			' Notes = 0 gives width 9. Any other value gives 18, including values other than 1,
 			' which get no notes below.
 			If _regression.Notes = 0 Then

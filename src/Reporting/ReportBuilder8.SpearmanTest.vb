@@ -2,7 +2,7 @@ Namespace Reporting
 Friend NotInheritable Partial Class ReportBuilder8
 
     'Spearman rank correlation test report.
-    Private Sub BuildReport4()
+    Private Sub WriteSpearmanTest()
 
         'First, compute the Spearman correlation.
         Call RegressionMethods.ComputeSpearmanCorrelation(CInt(_regression.N), _regression.WP, DataY, DataRanks, DataX, _regression.Spearman)

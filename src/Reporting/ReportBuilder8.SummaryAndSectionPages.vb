@@ -65,7 +65,7 @@ Namespace Reporting
             Call RegressionMethods.BuildRegressionSummary(_regression, _axisLabels)
 
             ' Working on a clone keeps the section ruler and tab stops of this page off _document,
-            ' which BuildReport2 reuses.
+            ' which WriteDescriptiveStatistics reuses.
             _secondaryHe = CType(_document.Clone(), ReportTypes.HeType)
             _secondaryHe.TitleRuler = _rulers(13)
 
@@ -80,7 +80,7 @@ Namespace Reporting
             Call PatternCatalog.WriteTable(ruler, lenstr, k, 17, _axisLabels, 3, _stringIndex, _rulers(1), _document.Ptt.Line1a, _secondaryHe)
             Call ReportPrinter.WriteBlankLine(_secondaryHe)
         End Sub
-        Private Sub BuildReport2()
+        Private Sub WriteDescriptiveStatistics()
             ReportSettings.PageLayout.OutputWidth = 11
 
             ' Start a new section
