@@ -1,7 +1,7 @@
 Namespace Reporting
 Partial Friend NotInheritable Class ReportBuilder22
 
-    Private Sub BuildReport2()
+    Private Sub WriteAnovaTable()
         Dim RT As ReportTypes.RulerType
         RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, ResourceStrings.GetText(1163947))
         ' Column count grows by 1.5 per term and is truncated to Integer; for example, 4 terms

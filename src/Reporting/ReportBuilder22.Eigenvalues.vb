@@ -3,9 +3,9 @@ Partial Friend NotInheritable Class ReportBuilder22
 #Region " Variable Declarations "
 #End Region
 
-#Region "     BuildSummaryPage2"
+#Region "     WriteEigenvalueTable"
 
-    Private Sub BuildSummaryPage2()
+    Private Sub WriteEigenvalueTable()
         NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(611415))
         ' The width is based on NAX1 in both modes, even when mode 1 prints only NAX rows.
         ReportSettings.PageLayout.OutputWidth = 4 + Results.NAX1

@@ -67,7 +67,7 @@ Namespace Reporting
 		End Sub
 
 		'==========================================================================================-
-		Private Sub WriteSummaryTable2()
+		Private Sub WritePressSection()
 
 			Dim fm() As Integer
 			Dim Pct() As Double

@@ -8,7 +8,7 @@ Partial Friend NotInheritable Class ReportBuilder22
         LinesOnPage,
         _rowIndex As Integer
 
-    Private Sub BuildReport3()
+    Private Sub WriteBootstrapLimits()
         Dim s, TStr As String
 
         s = "Alphas"

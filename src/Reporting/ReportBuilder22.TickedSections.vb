@@ -42,16 +42,16 @@ Partial Friend NotInheritable Class ReportBuilder22
         If _controlItems(242).ParagraphValues(0) <> 0 Then BuildSummaryPage()
         WriteReport()
         If Results.BT.Active <> 0 Then
-            ' The bootstrap sample size must be copied from N before the run. BuildReport3 then
+            ' The bootstrap sample size must be copied from N before the run. WriteBootstrapLimits then
             ' reports on the bootstrap result.
             Results.BT.N = Results.N
             RowPredictor.RunBootstrap(Results, _panelForm)
-            BuildReport3()
+            WriteBootstrapLimits()
         End If
 
         If _controlItems(216).ParagraphValues(0) <> 0 Then WriteFullRegressionTable()
-        If _controlItems(288).ParagraphValues(0) <> 0 Then BuildReport2()
-        If _controlItems(258).ParagraphValues(0) <> 0 Then WriteSummaryTable2()
+        If _controlItems(288).ParagraphValues(0) <> 0 Then WriteAnovaTable()
+        If _controlItems(258).ParagraphValues(0) <> 0 Then WritePressSection()
         If _controlItems(255).ParagraphValues(0) <> 0 Then BuildNormalityReport()
         If _controlItems(256).ParagraphValues(0) <> 0 Then WriteCorrelationReport()
         If _controlItems(217).ParagraphValues(0) <> 0 Then BuildDetailTable()
@@ -66,9 +66,9 @@ Partial Friend NotInheritable Class ReportBuilder22
         ' In a single-line If, the statements after the colon also run only when the item is
         ' ticked. The mode is set right before each call that reads it.
         If _controlItems(226).ParagraphValues(0) <> 0 Then ReportMode = 1 : WriteEvidenceTable()
-        If _controlItems(227).ParagraphValues(0) <> 0 Then ReportMode = 1 : BuildSummaryPage2()
+        If _controlItems(227).ParagraphValues(0) <> 0 Then ReportMode = 1 : WriteEigenvalueTable()
         If _controlItems(228).ParagraphValues(0) <> 0 Then ReportMode = 2 : WriteEvidenceTable()
-        If _controlItems(229).ParagraphValues(0) <> 0 Then ReportMode = 2 : BuildSummaryPage2()
+        If _controlItems(229).ParagraphValues(0) <> 0 Then ReportMode = 2 : WriteEigenvalueTable()
         If Results.Rob.Active <> 0 Then
             ' This ruler table is written only when the robust option is active.
             If _controlItems(113).ParagraphValues(0) <> 0 Then _factorCount = 5 : WriteRulerTable()
