@@ -8,7 +8,7 @@ Namespace Reporting
     Partial Friend NotInheritable Class ScatterPlotBuilder2
 
 #Region "13. Calculations "
-        Private Sub BuildReport2()
+        Private Sub WritePercentileTable()
 
             ' The output width grows by FontIndex for each requested percentile.
             ReportSettings.PageLayout.OutputWidth = 4 + CensorSettings.NumPercentiles * FontIndex

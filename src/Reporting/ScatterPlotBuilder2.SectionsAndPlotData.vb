@@ -33,7 +33,7 @@ Namespace Reporting
             End If
             If AxisMode <> 0 Then
                 ReportPrinter.AddSectionEntry(69, 69, StartRow, Sections)
-                BuildReport2()
+                WritePercentileTable()
             End If
             If Quality <> 0 Then
                 ReportPrinter.AddSectionEntry(17, 17, StartRow, Sections)

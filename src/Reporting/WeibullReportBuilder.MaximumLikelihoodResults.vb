@@ -6,7 +6,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
 #Region " Code "
 
     ' *******************************************************************
-    Private Sub BuildReport3()
+    Private Sub WriteEstimatesAtTimes()
 
         _groupIndex = _dataSet.GroupIndex
 

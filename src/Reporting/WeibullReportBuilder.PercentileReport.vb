@@ -3,7 +3,7 @@ Partial NotInheritable Class WeibullReportBuilder
 
 #Region "Routines"
 
-	Private Sub BuildReport2()
+	Private Sub WritePercentileTable()
 		_pageCounter = 0
 		With _dataSet.Groups(_dataSet.GroupIndex)
 			_mleCount = .wMLE.M

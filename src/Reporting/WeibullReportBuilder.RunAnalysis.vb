@@ -533,7 +533,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                 End If
                 If _numberColumn <> 0 Or _plotHeight <> 0 Then
                     ReportPrinter.AddSectionEntry(82, 82, _sectionCount, _sectionList)
-                    BuildReport3()
+                    WriteEstimatesAtTimes()
                 End If
                 If _indexColumn <> 0 Or _printEnabled <> 0 Then
                     ReportPrinter.AddSectionEntry(82, 82, _sectionCount, _sectionList)
@@ -553,7 +553,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                 End If
                 If _valueColumn <> 0 Or _maxIterations <> 0 Then
                     ReportPrinter.AddSectionEntry(69, 69, _sectionCount, _sectionList)
-                    BuildReport2()
+                    WritePercentileTable()
                 End If
                 If _scaleColumn <> 0 Then
                     ReportPrinter.AddSectionEntry(83, 83, _sectionCount, _sectionList)
