@@ -117,19 +117,19 @@ Partial Public NotInheritable Class CircularCorr
 					' The editing dialog appears only when the interactive flag is nonzero and the
 					' run is not in batch mode.
 					If SpInParms.EditInteractive <> 0 And Not ReportSettings.IsBatchMode Then
-						With Reporting.AppContext.ActiveDocument.Create2()
+						With Reporting.AppContext.ActiveDocument.GetRosePlotForm()
 							.RosePlotIn1.SPL = SpInParms.Clone
 							.RosePlotIn1.SPL.GraphicsInitType = 2
 							.RosePlotIn1.InString = CStr(_inputLists(_inputIndex).Vector(0))
 							.RosePlotIn1.XYData = PloyMainY.Clone
-							Dim DialogAnswer As System.Windows.Forms.DialogResult = Reporting.AppContext.ActiveDocument.Create2().ShowDialog()
+							Dim DialogAnswer As System.Windows.Forms.DialogResult = Reporting.AppContext.ActiveDocument.GetRosePlotForm().ShowDialog()
 							' A cancelled dialog leaves the stored settings string unchanged;
 							' otherwise the edited string is written back and used for the plot
 							' below.
-							If Not Reporting.AppContext.ActiveDocument.Create2().Cancelled Then
+							If Not Reporting.AppContext.ActiveDocument.GetRosePlotForm().Cancelled Then
 								_inputLists(_inputIndex).Vector(0) = .RosePlotIn1.InString
 							End If
-							Reporting.AppContext.ActiveDocument.Create2().Dispose()
+							Reporting.AppContext.ActiveDocument.GetRosePlotForm().Dispose()
 						End With
 					End If
 					

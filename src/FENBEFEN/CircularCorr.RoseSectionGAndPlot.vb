@@ -142,18 +142,18 @@ Partial Public NotInheritable Class CircularCorr
             ' the stored settings go straight to the plot.
             If Spl.EditInteractive <> 0 And ReportSettings.IsBatchMode = False Then
 
-                f1 = AppContext.ActiveDocument.Create2()
+                f1 = AppContext.ActiveDocument.GetRosePlotForm()
                 f1.RosePlotInf.SPL = CType(Spl.Clone, ScatterPlots.SpInParmsType)
                 f1.RosePlotInf.SPL.GraphicsInitType = 2
                 f1.RosePlotInf.InString = CStr(_inputLists(_inputRowIndex).Val(0))
                 f1.RosePlotInf.XYData = CType(SPData.Clone, ScatterPlots.PlotArrayType())
-                Dim result As DialogResult = AppContext.ActiveDocument.Create2().ShowDialog()
+                Dim result As DialogResult = AppContext.ActiveDocument.GetRosePlotForm().ShowDialog()
                 ' The edited plot string is kept only if the dialog was not cancelled; otherwise
                 ' the earlier input string goes to the plot.
-                If AppContext.ActiveDocument.Create2().Cancel = False Then
+                If AppContext.ActiveDocument.GetRosePlotForm().Cancel = False Then
                     _inputLists(_inputRowIndex).Val(0) = f1.RosePlotInf.InString
                 End If
-                AppContext.ActiveDocument.Create2().Dispose()
+                AppContext.ActiveDocument.GetRosePlotForm().Dispose()
 
             End If
 

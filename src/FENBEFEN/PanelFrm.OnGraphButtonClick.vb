@@ -760,8 +760,8 @@ Partial Public NotInheritable Class PanelFrm
 					Reporting.AppContext.ActiveDocument.ProfilePlotFrm.Dispose()
 				Case 80
 					System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-					Reporting.AppContext.ActiveDocument.Create2.PlotSetup.SPL.GraphicsInitType = 1
-					Reporting.AppContext.ActiveDocument.Create2.PlotSetup.InString = CStr(ControlDefs(g).Values(0))
+					Reporting.AppContext.ActiveDocument.GetRosePlotForm.PlotSetup.SPL.GraphicsInitType = 1
+					Reporting.AppContext.ActiveDocument.GetRosePlotForm.PlotSetup.InString = CStr(ControlDefs(g).Values(0))
 					
 					Try
 						Reporting.ReportSettings.HasCheckedBox = CBool(ControlDefs(g).CheckBoxIndex > 0)
@@ -770,16 +770,16 @@ Partial Public NotInheritable Class PanelFrm
 						End If
 						
 						' show the graph.
-						Dim rj As System.Windows.Forms.DialogResult = Reporting.AppContext.ActiveDocument.Create2.ShowDialog
+						Dim rj As System.Windows.Forms.DialogResult = Reporting.AppContext.ActiveDocument.GetRosePlotForm.ShowDialog
 						' see what to do.
-						If Not Reporting.AppContext.ActiveDocument.Create2.Aborted Then '/ plot form was terminated normally
+						If Not Reporting.AppContext.ActiveDocument.GetRosePlotForm.Aborted Then '/ plot form was terminated normally
 							If Reporting.ReportSettings.HasCheckedBox Then CType(Checkbox1(ControlDefs(g).CheckBoxIndex), System.Windows.Forms.CheckBox).Checked = Reporting.ReportSettings.CheckedValue
-							ControlDefs(g).Values(0) = Reporting.AppContext.ActiveDocument.Create2.PlotSetup.InString
+							ControlDefs(g).Values(0) = Reporting.AppContext.ActiveDocument.GetRosePlotForm.PlotSetup.InString
 						End If
 					Catch
 					End Try
 					
-					Reporting.AppContext.ActiveDocument.Create2.Dispose()
+					Reporting.AppContext.ActiveDocument.GetRosePlotForm.Dispose()
 				Case 84
 					' Forest Plot
 					System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor

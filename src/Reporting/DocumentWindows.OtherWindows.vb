@@ -219,7 +219,7 @@ Partial Friend NotInheritable Class DocumentWindows
         Return My.Forms.ForestPlotFrm
     End Function
 
-    Public Function Create2() As FENBEFEN.RosePlotFrm
+    Public Function GetRosePlotForm() As FENBEFEN.RosePlotFrm
         Return My.Forms.RosePlotFrm
     End Function
 

@@ -225,14 +225,14 @@ Partial Module EigenSolver
         Tries = 0
 
         Do
-            FLo = EvaluateIntegral2(Dimension, Kind, LoLimit, Extra) - Target
+            FLo = EvaluateStudentizedIntegral(Dimension, Kind, LoLimit, Extra) - Target
             If Math.Abs(FLo) <= _parameters.CCEps Then
                 Result = LoLimit
                 Status = 3
                 Return
             End If
             SignLo = MathHelper.FSign(1.0#, FLo)
-            FHi = EvaluateIntegral2(Dimension, Kind, HiLimit, Extra) - Target
+            FHi = EvaluateStudentizedIntegral(Dimension, Kind, HiLimit, Extra) - Target
             If Math.Abs(FHi) <= _parameters.CCEps Then
                 Result = HiLimit
                 Status = 4
@@ -269,7 +269,7 @@ Partial Module EigenSolver
             ' FHi) crosses zero. With LoLimit = 0, FLo = -1, HiLimit = 2, FHi = 1 this gives 1.
             Result = (FLo * HiLimit - FHi * LoLimit) / (FLo - FHi)
             SignOld = MathHelper.FSign(1.0#, FMid)
-            FMid = EvaluateIntegral2(Dimension, Kind, Result, Extra) - Target
+            FMid = EvaluateStudentizedIntegral(Dimension, Kind, Result, Extra) - Target
             Iterations = Iter
             ' Whichever end has the same sign as FMid is replaced, so the root stays bracketed
             ' when the start was bracketed.

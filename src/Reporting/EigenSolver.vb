@@ -5,7 +5,7 @@ Partial Module EigenSolver
     Private _parameters As PowerModel.MCProbType
 
     ''' <summary>
-    ''' Fills the module-level _parameters that EvaluateIntegral and EvaluateIntegral2 read, so this
+    ''' Fills the module-level _parameters that EvaluateIntegral and EvaluateStudentizedIntegral read, so this
     ''' must run first. n is read from index 1 to t, and group t is the control.
     ''' </summary>
     Public Sub InitializeFactors(ByRef m As Integer, ByRef t As Integer, ByRef c As _
@@ -260,7 +260,7 @@ Partial Module EigenSolver
         End Select
     End Sub
 
-    Public Function EvaluateIntegral2(ByRef NumVar As Integer, ByRef t As Integer, ByRef b _
+    Public Function EvaluateStudentizedIntegral(ByRef NumVar As Integer, ByRef t As Integer, ByRef b _
         As Double, ByRef ppp As Double) As Double
         Const eps1 As Double = 0.000005
         Const eps2 As Double = 0.999995
@@ -303,7 +303,7 @@ Partial Module EigenSolver
                 TT = R5 * Math.Exp(RGL1) * bb * _parameters.Wl(j)
                 RC1 = RC1 + TT
             Next j
-            EvaluateIntegral2 = RC1
+            EvaluateStudentizedIntegral = RC1
         End If
     End Function
 

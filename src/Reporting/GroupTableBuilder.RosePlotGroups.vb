@@ -119,7 +119,7 @@ Friend NotInheritable Partial Class GroupTableBuilder
 					' The dialog opens only when interactive editing is set and the run is not in
 					' batch mode.
 					If CBool(parms.EditInteractive) And Not ReportSettings.IsBatchMode Then
-						plotForm = AppContext.ActiveDocument.Create2()  'populat the entry privpar structure
+						plotForm = AppContext.ActiveDocument.GetRosePlotForm()  'populat the entry privpar structure
 						plotForm.InParms.SPL = CType(parms.Clone(), ScatterPlots.SpInParmsType)
 						plotForm.InParms.SPL.GraphicsInitType = 2
 						plotForm.InParms.InString = Annotations(SortOrder).Values(0)

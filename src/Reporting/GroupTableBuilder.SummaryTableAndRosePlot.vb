@@ -151,7 +151,7 @@ Namespace Reporting
         ' In batch mode the dialog is skipped even when interactive editing is on.
         If sp.EditInteractive <> 0 And _
         Not ReportSettings.IsBatchMode Then
-          frm = AppContext.ActiveDocument.Create2()
+          frm = AppContext.ActiveDocument.GetRosePlotForm()
           frm.Parms.SPL = CType(sp.Clone(), ScatterPlots.SpInParmsType)
           frm.Parms.SPL.GraphicsInitType = 2
           frm.Parms.InString = Annotations(BorderWidth).InitValues(0)
