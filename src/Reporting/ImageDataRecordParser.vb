@@ -1,5 +1,5 @@
 ' Panel layouts that ButtonMetrics.DispatchRecord hands to this module, one Case a procedure id.
-' A layout the first commit lacks and that is not yet written throws NotImplementedException naming it.
+' A layout this program lacks throws NotImplementedException naming it.
 Namespace Reporting
 
     Module ImageDataRecordParser

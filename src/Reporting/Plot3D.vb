@@ -2,7 +2,7 @@ Imports System.Drawing.Drawing2D
 
 Namespace Reporting
 ''' <summary>
-''' Stand-in for the 3D chart renderer, which the first commit lacks: the 3D scatter, surface, bar
+''' Stand-in for the 3D chart renderer, which this program lacks: the 3D scatter, surface, bar
 ''' and line charts drawn plainly in an oblique view of a box into the plot's metafile, X across,
 ''' Y into the depth and Z up, with the box's back walls, each axis's range at its ends, the axis
 ''' titles (sp.Labels.X, Y, Z), the title (Labels.T) and the names of the groups (sp.GroupName)

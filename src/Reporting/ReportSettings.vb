@@ -607,7 +607,7 @@ Module ReportSettings
 #Region "Report text and layout"
 
     ''' <summary>
-    ''' Texts of numbered program messages. The first commit gives no string for them, so each
+    ''' Texts of numbered program messages. The program holds no string for them, so each
     ''' reads as a neutral placeholder naming its number.
     ''' </summary>
     Public ReadOnly MessageTexts() As String = Enumerable.Range(0, 600).Select(Function(i) "[" & CStr(i) & "]").ToArray()
