@@ -1,7 +1,7 @@
 Imports Reporting
 
 ''' <summary>
-''' The design procedures of issue 36 run from their menu items (or, where none opens them, from
+''' The design procedures run from their menu items (or, where none opens them, from
 ''' their panels): each writes its design into the data sheet, checked against designs worked by
 ''' hand; and the cluster-randomized sample sizes.
 ''' </summary>

@@ -1,5 +1,5 @@
 ''' <summary>
-''' The regression relatives of issue 36 run from their menu items: comparable sales (136), the
+''' The regression relatives run from their menu items: comparable sales (136), the
 ''' appraisal ratio study (96), all-possible and stepwise regression (54, 61) and the Box-Cox
 ''' transformations (300-302), against numbers worked by hand.
 ''' </summary>
