@@ -308,8 +308,7 @@ Partial Module CategoryModels
         Dim Prob As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim cloned As LinTestType = Me
-            Return cloned
+            Return Me
         End Function
     End Structure
 
@@ -331,8 +330,7 @@ Partial Module CategoryModels
         Dim UCL As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim cloned As LSMeanType = Me
-            Return cloned
+            Return Me
         End Function
     End Structure
 
@@ -458,8 +456,7 @@ Partial Module CategoryModels
         Dim Range As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim cloned As MinMaxType = Me
-            Return cloned
+            Return Me
         End Function
     End Structure
 

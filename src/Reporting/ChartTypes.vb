@@ -24,8 +24,7 @@ Partial Module ChartTypes
         Dim V As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim cloned As HazRatType = Me
-            Return cloned
+            Return Me
         End Function
     End Structure
 

@@ -229,7 +229,6 @@ Module FilterFileUtilities
     End Sub
 
     Public Function ExtractSheetName(ByVal CmdLinux As String) As String
-        Dim s As String
         Dim t As Integer = Len(CmdLinux)
         If CmdLinux <> "" Then
             Dim i As Integer
@@ -257,8 +256,7 @@ Module FilterFileUtilities
             c = Left(CmdLinux, (barraF - 1))
             c = Right(c, (barraF - barraI - 1))
             If Len(c) > 25 Then c = Left(c, 25) & StringTable.GetString(554107)
-            s = StringTable.GetString(464566) & ValueFormatter.FormatText(c, False) & StringTable.GetString(50054)
-            Return s
+            Return StringTable.GetString(464566) & ValueFormatter.FormatText(c, False) & StringTable.GetString(50054)
         Else
             Return ""
         End If

@@ -40,8 +40,7 @@ Partial Module FitModels
         Dim YTran As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim copy As CFDataType = Me
-            Return copy
+            Return Me
         End Function
     End Structure
 

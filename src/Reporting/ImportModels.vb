@@ -151,8 +151,7 @@ Partial Friend NotInheritable Class ImportModels
         Dim VarName As String
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim copy As FilterConditionType = Me
-            Return copy
+            Return Me
         End Function
     End Structure
 

@@ -789,15 +789,13 @@ Namespace Reporting
         ''' </summary>
         Public Function ComputeCombinedProbability(ByRef Stat As Double, ByRef NumMeans As Double, _
                                                    ByRef NumGroups As Double, ByRef DF As Double) As Double
-            Dim Prob As Double
             Dim ProbF As Double
             Dim ProbRange As Double
             Dim Wt As Double = (NumGroups - 1) / NumGroups
 
             ProbRange = 1 - NormalDistribution.RangeProbability(Math.Abs(Stat) * Math.Sqrt(2), NumMeans, DF)
             ProbF = 1 - NormalDistribution.ComputeRatio(Stat ^ 2, 1, DF) ^ NumGroups
-            Prob = Wt * ProbRange + (1 - Wt) * ProbF
-            Return Prob
+            Return Wt * ProbRange + (1 - Wt) * ProbF
         End Function
 
         Public Function SearchCriticalValue(ByVal AltHypoth As FENBEFEN.Enums._AlternativeHypo, ByVal ControlIdx As Integer, _

@@ -164,7 +164,6 @@ Module PlotRenderer
         Dim LabelText As String
         Dim OutOfRange As Integer
         Dim LinePtr() As ScatterPlots.LineType
-        Dim ResultFile As String
         Dim DrawFlag, GroupNum, ii As Integer
         Dim sSymbols() As ScatterPlots.SymType
         Dim LowRow, HighRow, MidRow, i As Integer
@@ -220,7 +219,6 @@ Module PlotRenderer
                 LabelOffset = 0.5
         End Select
 
-        ResultFile = ""
         ' ClusterCenters is copied into an Object array so that entries can later hold fractional
         ' midpoints.
         For i = 1 To NumMerges
@@ -454,8 +452,7 @@ Module PlotRenderer
         FileName = FileHelper.BuildFileName(StringTable.GetString(570933), StringTable.GetString(568059))
         AxisDrawer.SaveMetaFile(MetaHandle, FileName, SPIN.PictureSizeFlag)
         AxisDrawer.ReleaseMetaFile(MetaHandle)
-        ResultFile = FileName
-        Return ResultFile
+        Return FileName
     End Function
 
     Public Function GetPlotFileName(ByRef SPIN As ReportTypes.ScatPlotInType, ByRef Setup() As ReportTypes.CellRecord, ByRef PlotNum As Integer, ByRef ScatPlots() As ScatterPlots.ScatterPlotType, ByRef NumScatPlots As Integer, ByRef Title As String, ByRef SubTitle As String, ByRef Extension As String, ByRef PlotType As Integer) As String

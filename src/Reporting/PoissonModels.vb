@@ -865,8 +865,7 @@ Partial Friend NotInheritable Class PoissonModels
         Dim Value As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim cloned As RoseDataType = Me
-            Return cloned
+            Return Me
         End Function
     End Structure
 

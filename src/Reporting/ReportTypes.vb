@@ -765,8 +765,7 @@ Partial Module ReportTypes
         Public CellD As Double
 
         Public Function Clone() As Object Implements ICloneable.Clone
-            Dim copy As ModelSpec = Me
-            Return copy
+            Return Me
         End Function
     End Structure
 
@@ -793,8 +792,7 @@ Partial Module ReportTypes
         Public Title As String
 
         Public Function Clone() As Object Implements ICloneable.Clone
-            Dim copy As PageTitleType = Me
-            Return copy
+            Return Me
         End Function
     End Structure
 

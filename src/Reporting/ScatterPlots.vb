@@ -140,8 +140,7 @@ Partial Module ScatterPlots
         Dim YMin As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim cloned As DataLimitsType = Me
-            Return cloned
+            Return Me
         End Function
 
         Friend Function Serialize() As String
@@ -254,8 +253,7 @@ Partial Module ScatterPlots
         Dim Colors() As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim cloned As FillStructure = Me
-            Return cloned
+            Return Me
         End Function
 
         ''' <summary>
@@ -328,8 +326,7 @@ Partial Module ScatterPlots
         Dim Size As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim cloned As FontType = Me
-            Return cloned
+            Return Me
         End Function
 
         Friend Sub LoadFont(ByVal source As System.Drawing.Font)
@@ -352,8 +349,7 @@ Partial Module ScatterPlots
         Dim Width As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim cloned As GridParmsType = Me
-            Return cloned
+            Return Me
         End Function
 
         Friend Function Serialize() As String
@@ -423,8 +419,7 @@ Partial Module ScatterPlots
         Dim ZVar As String
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim cloned As LabelSubstitutesType = Me
-            Return cloned
+            Return Me
         End Function
 
         ''' <summary>Every substitute label empty and both variable data types 0.</summary>
@@ -741,8 +736,7 @@ Partial Module ScatterPlots
         Dim AddToStart As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim cloned As LineAddEndsType = Me
-            Return cloned
+            Return Me
         End Function
 
         Friend Sub Defaults(ByVal addEnds As Integer)
@@ -857,8 +851,7 @@ Partial Module ScatterPlots
         Dim Width As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim cloned As LineStyleType = Me
-            Return cloned
+            Return Me
         End Function
     End Structure
 

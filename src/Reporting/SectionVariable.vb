@@ -481,8 +481,7 @@ Partial Friend NotInheritable Class SectionVariable
         Dim SXY As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim copy As CorrType = Me
-            Return copy
+            Return Me
         End Function
     End Structure
 

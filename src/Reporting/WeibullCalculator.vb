@@ -190,14 +190,12 @@ Module WeibullCalculator
     End Function
 
     Function ComputeLogLikelihood(ByRef d As Double, ByRef e As Double, ByRef g As Double, ByRef i As Double, ByRef j As Double) As Double
-        Dim m As Double
         If d <= 0 Or e <= 0 Then
             ' Sentinel for non-positive shapes, which have no valid likelihood.
             ComputeLogLikelihood = -1.7E+308
             Exit Function
         End If
-        m = -j * (MathHelper.LogGamma(d) + MathHelper.LogGamma(e) - MathHelper.LogGamma(d + e)) + (d - 1) * g + (e - 1) * i
-        Return m
+        Return -j * (MathHelper.LogGamma(d) + MathHelper.LogGamma(e) - MathHelper.LogGamma(d + e)) + (d - 1) * g + (e - 1) * i
     End Function
 
     Sub ComputeMedianRanks(ByRef d As PoissonModels.AnalysisData, ByRef e() As PoissonModels.WeibullRowType)
