@@ -105,7 +105,7 @@ Partial Public NotInheritable Class CircularCorr
                 ' Group names are filled only when a grouping variable exists; otherwise the
                 ' entries stay empty.
                 If _scatterPlots(1).PD.GroupVars(1) > 0 Then
-                    _noteRow = CInt(_sectionInfos(_groupIndex).VNum(1))
+                    _noteRow = _sectionInfos(_groupIndex).VNum(1)
                     _groupNameValue = CellWriter.ComputeLabel(_sectionInfos(_groupIndex).V(1), _factorList(1), _groupCounter, 0, "", _factorValue)
                     ' Empty or Null group values give a blank name, strings are kept as they are,
                     ' and other values are trimmed after conversion.

@@ -431,7 +431,7 @@ Partial Public Class OutputFrm
                 Case 1
                     Dim T As New TreeNode
                     T.Text = CType(document_target, TXTextControl.TextField).Name
-                    T.Name = CType(document_target, TXTextControl.DocumentTarget).TargetName
+                    T.Name = document_target.TargetName
                     ' Tag keeps the field's start position, which is used later as an
                     ' InputPosition when the node is chosen.
                     T.Tag = CType(document_target, TXTextControl.TextField).Start
@@ -444,7 +444,7 @@ Partial Public Class OutputFrm
                     If GrpCounter > 0 Then
                         Dim T As New TreeNode
                         T.Text = CType(document_target, TXTextControl.TextField).Name
-                        T.Name = CType(document_target, TXTextControl.DocumentTarget).TargetName
+                        T.Name = document_target.TargetName
                         T.Tag = CType(document_target, TXTextControl.TextField).Start
                         Dim TT As Integer = nodegroup(GrpCounter).Nodes.Add(T)
                     Else
@@ -460,7 +460,7 @@ Partial Public Class OutputFrm
                         Dim Parent1Key As Integer = NavigationTree.Nodes.Add(Parent1)
                         Dim T3 As New TreeNode
                         T3.Text = CType(document_target, TXTextControl.TextField).Name
-                        T3.Name = CType(document_target, TXTextControl.DocumentTarget).TargetName
+                        T3.Name = document_target.TargetName
                         T3.Tag = CType(document_target, TXTextControl.TextField).Start
                         Dim TT2 As Integer = nodegroup(GrpCounter).Nodes.Add(T3)
                     End If

@@ -147,7 +147,7 @@ Partial Public NotInheritable Class PanelFrm
 						Reporting.AppContext.ActiveDocument.LinePlotFrm.PlotSetup.SPL.ShowRadiusPct = ControlDefs(g).ShowRadiusPct
 						' The line plot receives only PlotSubType and ShowRadiusPct. ShowAlpha and
 						' ShowNoInt are not passed.
-						Reporting.ReportSettings.HasCheckedBox = CBool(ControlDefs(g).CheckBoxIndex > 0)
+						Reporting.ReportSettings.HasCheckedBox = ControlDefs(g).CheckBoxIndex > 0
 						If Reporting.ReportSettings.HasCheckedBox Then
 							Reporting.ReportSettings.CheckedValue = CBool(ControlDefs(ControlDefs(g).CheckBoxIndex).Values(0))
 						End If
@@ -272,7 +272,7 @@ Partial Public NotInheritable Class PanelFrm
 					
 					Try
 						Reporting.AppContext.ActiveDocument.ProbabilityPlotFrm.ProbabilitySetup.SPL.ShowRadiusPct = ControlDefs(g).ShowRadiusPct
-						Reporting.ReportSettings.HasCheckedBox = CBool(ControlDefs(g).CheckBoxIndex > 0)
+						Reporting.ReportSettings.HasCheckedBox = ControlDefs(g).CheckBoxIndex > 0
 						If Reporting.ReportSettings.HasCheckedBox Then
 							Reporting.ReportSettings.CheckedValue = CBool(ControlDefs(ControlDefs(g).CheckBoxIndex).Values(0))
 						End If
@@ -297,7 +297,7 @@ Partial Public NotInheritable Class PanelFrm
 					
 					Try
 						Reporting.AppContext.ActiveDocument.CurvePlotFrm.CurveSetup.SPL.ShowRadiusPct = ControlDefs(g).ShowRadiusPct
-						Reporting.ReportSettings.HasCheckedBox = CBool(ControlDefs(g).CheckBoxIndex > 0)
+						Reporting.ReportSettings.HasCheckedBox = ControlDefs(g).CheckBoxIndex > 0
 						If Reporting.ReportSettings.HasCheckedBox Then
 							Reporting.ReportSettings.CheckedValue = CBool(ControlDefs(ControlDefs(g).CheckBoxIndex).Values(0))
 						End If
@@ -321,7 +321,7 @@ Partial Public NotInheritable Class PanelFrm
 					
 					Try
 						Reporting.AppContext.ActiveDocument.ResponsePlotFrm.ResponseSetup.SPL.ShowRadiusPct = ControlDefs(g).ShowRadiusPct
-						Reporting.ReportSettings.HasCheckedBox = CBool(ControlDefs(g).CheckBoxIndex > 0)
+						Reporting.ReportSettings.HasCheckedBox = ControlDefs(g).CheckBoxIndex > 0
 						If Reporting.ReportSettings.HasCheckedBox Then
 							Reporting.ReportSettings.CheckedValue = CBool(ControlDefs(ControlDefs(g).CheckBoxIndex).Values(0))
 						End If
@@ -349,7 +349,7 @@ Partial Public NotInheritable Class PanelFrm
 						.ChartSetup.InString = CStr(ControlDefs(g).Values(0))
 						
 						Try
-							Reporting.ReportSettings.HasCheckedBox = CBool(ControlDefs(g).CheckBoxIndex > 0)
+							Reporting.ReportSettings.HasCheckedBox = ControlDefs(g).CheckBoxIndex > 0
 							If Reporting.ReportSettings.HasCheckedBox Then
 								Reporting.ReportSettings.CheckedValue = CBool(ControlDefs(ControlDefs(g).CheckBoxIndex).Values(0))
 							End If
@@ -388,7 +388,7 @@ Partial Public NotInheritable Class PanelFrm
 						.ChartSetup.InString = CStr(ControlDefs(g).Values(0))
 						
 						Try
-							Reporting.ReportSettings.HasCheckedBox = CBool(ControlDefs(g).CheckBoxIndex > 0)
+							Reporting.ReportSettings.HasCheckedBox = ControlDefs(g).CheckBoxIndex > 0
 							If Reporting.ReportSettings.HasCheckedBox Then
 								Reporting.ReportSettings.CheckedValue = CBool(ControlDefs(ControlDefs(g).CheckBoxIndex).Values(0))
 							End If
@@ -456,7 +456,7 @@ Partial Public NotInheritable Class PanelFrm
 					
 					Try
 						Reporting.AppContext.ActiveDocument.GSPlotFrm.GSSetup.SPL.ShowRadiusPct = ControlDefs(g).ShowRadiusPct
-						Reporting.ReportSettings.HasCheckedBox = CBool(ControlDefs(g).CheckBoxIndex > 0)
+						Reporting.ReportSettings.HasCheckedBox = ControlDefs(g).CheckBoxIndex > 0
 						If Reporting.ReportSettings.HasCheckedBox Then
 							Reporting.ReportSettings.CheckedValue = CBool(ControlDefs(ControlDefs(g).CheckBoxIndex).Values(0))
 						End If
@@ -493,7 +493,7 @@ Partial Public NotInheritable Class PanelFrm
 						.Chart3DSetup.InString = CStr(ControlDefs(g).Values(0))
 						
 						Try
-							Reporting.ReportSettings.HasCheckedBox = CBool(ControlDefs(g).CheckBoxIndex > 0)
+							Reporting.ReportSettings.HasCheckedBox = ControlDefs(g).CheckBoxIndex > 0
 							If Reporting.ReportSettings.HasCheckedBox Then
 								Reporting.ReportSettings.CheckedValue = CBool(ControlDefs(ControlDefs(g).CheckBoxIndex).Values(0))
 							End If
@@ -524,7 +524,7 @@ Partial Public NotInheritable Class PanelFrm
 						.MosaicSetup.InString = CStr(ControlDefs(g).Values(0))
 						
 						Try
-							Reporting.ReportSettings.HasCheckedBox = CBool(ControlDefs(g).CheckBoxIndex > 0)
+							Reporting.ReportSettings.HasCheckedBox = ControlDefs(g).CheckBoxIndex > 0
 							If Reporting.ReportSettings.HasCheckedBox Then
 								Reporting.ReportSettings.CheckedValue = CBool(ControlDefs(ControlDefs(g).CheckBoxIndex).Values(0))
 							End If
@@ -633,7 +633,7 @@ Partial Public NotInheritable Class PanelFrm
 							CStr(ControlDefs(g).Values(0))
 						
 						Try
-							Reporting.ReportSettings.HasCheckedBox = CBool(ControlDefs(g).CheckBoxIndex > 0)
+							Reporting.ReportSettings.HasCheckedBox = ControlDefs(g).CheckBoxIndex > 0
 							If Reporting.ReportSettings.HasCheckedBox Then
 								Reporting.ReportSettings.CheckedValue = CBool(ControlDefs(ControlDefs(g).CheckBoxIndex).Values(0))
 							End If
@@ -666,7 +666,7 @@ Partial Public NotInheritable Class PanelFrm
 					End With
 					
 					Try
-						Reporting.ReportSettings.HasCheckedBox = CBool(ControlDefs(g).CheckBoxIndex > 0)
+						Reporting.ReportSettings.HasCheckedBox = ControlDefs(g).CheckBoxIndex > 0
 						If Reporting.ReportSettings.HasCheckedBox Then
 							Reporting.ReportSettings.CheckedValue = CBool(ControlDefs(ControlDefs(g).CheckBoxIndex).Values(0))
 						End If
@@ -690,7 +690,7 @@ Partial Public NotInheritable Class PanelFrm
 						.DendroSetup.InString = CStr(ControlDefs(g).Values(0))
 						
 						Try
-							Reporting.ReportSettings.HasCheckedBox = CBool(ControlDefs(g).CheckBoxIndex > 0)
+							Reporting.ReportSettings.HasCheckedBox = ControlDefs(g).CheckBoxIndex > 0
 							If Reporting.ReportSettings.HasCheckedBox Then
 								Reporting.ReportSettings.CheckedValue = CBool(ControlDefs(ControlDefs(g).CheckBoxIndex).Values(0))
 							End If
@@ -718,7 +718,7 @@ Partial Public NotInheritable Class PanelFrm
 						.RowOption = CInt(ControlDefs(25).Values(0))
 						.ColumnOption = CInt(ControlDefs(15).Values(0))
 						Try
-							Reporting.ReportSettings.HasCheckedBox = CBool(ControlDefs(g).CheckBoxIndex > 0)
+							Reporting.ReportSettings.HasCheckedBox = ControlDefs(g).CheckBoxIndex > 0
 							If Reporting.ReportSettings.HasCheckedBox Then
 								Reporting.ReportSettings.CheckedValue = CBool(ControlDefs(ControlDefs(g).CheckBoxIndex).Values(0))
 							End If
@@ -742,7 +742,7 @@ Partial Public NotInheritable Class PanelFrm
 					Reporting.AppContext.ActiveDocument.ProfilePlotFrm.PlotSetup.InString = CStr(ControlDefs(g).Values(0))
 					
 					Try
-						Reporting.ReportSettings.HasCheckedBox = CBool(ControlDefs(g).CheckBoxIndex > 0)
+						Reporting.ReportSettings.HasCheckedBox = ControlDefs(g).CheckBoxIndex > 0
 						If Reporting.ReportSettings.HasCheckedBox Then
 							Reporting.ReportSettings.CheckedValue = CBool(ControlDefs(ControlDefs(g).CheckBoxIndex).Values(0))
 						End If
@@ -764,7 +764,7 @@ Partial Public NotInheritable Class PanelFrm
 					Reporting.AppContext.ActiveDocument.GetRosePlotForm.PlotSetup.InString = CStr(ControlDefs(g).Values(0))
 					
 					Try
-						Reporting.ReportSettings.HasCheckedBox = CBool(ControlDefs(g).CheckBoxIndex > 0)
+						Reporting.ReportSettings.HasCheckedBox = ControlDefs(g).CheckBoxIndex > 0
 						If Reporting.ReportSettings.HasCheckedBox Then
 							Reporting.ReportSettings.CheckedValue = CBool(ControlDefs(ControlDefs(g).CheckBoxIndex).Values(0))
 						End If
@@ -796,7 +796,7 @@ Partial Public NotInheritable Class PanelFrm
 						)
 						
 						Try
-							Reporting.ReportSettings.HasCheckedBox = CBool(ControlDefs(g).CheckBoxIndex > 0)
+							Reporting.ReportSettings.HasCheckedBox = ControlDefs(g).CheckBoxIndex > 0
 							If Reporting.ReportSettings.HasCheckedBox Then
 								Reporting.ReportSettings.CheckedValue = CBool(ControlDefs(ControlDefs(g).CheckBoxIndex).Values(0))
 							End If
@@ -836,7 +836,7 @@ Partial Public NotInheritable Class PanelFrm
 						)
 						
 						Try
-							Reporting.ReportSettings.HasCheckedBox = CBool(ControlDefs(g).CheckBoxIndex > 0)
+							Reporting.ReportSettings.HasCheckedBox = ControlDefs(g).CheckBoxIndex > 0
 							If Reporting.ReportSettings.HasCheckedBox Then
 								Reporting.ReportSettings.CheckedValue = CBool(ControlDefs(ControlDefs(g).CheckBoxIndex).Values(0))
 							End If
@@ -868,7 +868,7 @@ Partial Public NotInheritable Class PanelFrm
 					)
 					
 					Try
-						Reporting.ReportSettings.HasCheckedBox = CBool(ControlDefs(g).CheckBoxIndex > 0)
+						Reporting.ReportSettings.HasCheckedBox = ControlDefs(g).CheckBoxIndex > 0
 						If Reporting.ReportSettings.HasCheckedBox Then
 							Reporting.ReportSettings.CheckedValue = CBool(ControlDefs(ControlDefs(g).CheckBoxIndex).Values(0))
 						End If
@@ -898,7 +898,7 @@ Partial Public NotInheritable Class PanelFrm
 					)
 					
 					Try
-						Reporting.ReportSettings.HasCheckedBox = CBool(ControlDefs(g).CheckBoxIndex > 0)
+						Reporting.ReportSettings.HasCheckedBox = ControlDefs(g).CheckBoxIndex > 0
 						If Reporting.ReportSettings.HasCheckedBox Then
 							Reporting.ReportSettings.CheckedValue = CBool(ControlDefs(ControlDefs(g).CheckBoxIndex).Values(0))
 						End If

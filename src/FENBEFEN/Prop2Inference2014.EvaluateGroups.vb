@@ -28,7 +28,7 @@ Partial Public NotInheritable Class Prop2Inference2014
         items1(4) = Profile.ShowItem3
         items1(5) = Profile.ShowItem4
         items1(6) = Profile.ShowItem5
-        items1(7) = CInt(Profile.ShowItem8)
+        items1(7) = Profile.ShowItem8
         items1(8) = Profile.ShowItem9
         items1(9) = Profile.ShowItem10
         ' The field is replaced by each group in turn. After the method returns it holds only the

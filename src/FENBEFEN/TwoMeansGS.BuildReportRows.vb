@@ -92,11 +92,11 @@ Partial Public NotInheritable Class TwoMeansGS
                     ' or three caption rows are always written.
                     Select Case _looks(0).GSDesign
                         Case 2, 3, 5, 6, 8, 9
-                            ReportPrinter.WriteRow(CStr(t1(0)), 0, CStr(t1(1)), 0, CStr(t1(2)), 0, CStr(t1(3)), 0, CStr(t1(4)), 0, CStr(t1(5)), 0, CStr(t1(6)), 0, _report)
+                            ReportPrinter.WriteRow(t1(0), 0, t1(1), 0, t1(2), 0, t1(3), 0, t1(4), 0, t1(5), 0, t1(6), 0, _report)
                     End Select
-                    ReportPrinter.WriteRow(CStr(t2(0)), 0, CStr(t2(1)), 0, CStr(t2(2)), 0, CStr(t2(3)), 0, CStr(t2(4)), 0, CStr(t2(5)), 0, CStr(t2(6)), 0, _report)
-                    ReportPrinter.WriteRow(CStr(wcap2(0)), 0, CStr(wcap2(1)), 0, CStr(wcap2(2)), 0, CStr(wcap2(3)), 0, CStr(wcap2(4)), 0, CStr(wcap2(5)), 0, CStr(wcap2(6)), 0, _report)
-                    ReportPrinter.WriteRow(CStr(wcap3(0)), 0, CStr(wcap3(1)), 0, CStr(wcap3(2)), 0, CStr(wcap3(3)), 0, CStr(wcap3(4)), 0, CStr(wcap3(5)), 0, CStr(wcap3(6)), 0, _report)
+                    ReportPrinter.WriteRow(t2(0), 0, t2(1), 0, t2(2), 0, t2(3), 0, t2(4), 0, t2(5), 0, t2(6), 0, _report)
+                    ReportPrinter.WriteRow(wcap2(0), 0, wcap2(1), 0, wcap2(2), 0, wcap2(3), 0, wcap2(4), 0, wcap2(5), 0, wcap2(6), 0, _report)
+                    ReportPrinter.WriteRow(wcap3(0), 0, wcap3(1), 0, wcap3(2), 0, wcap3(3), 0, wcap3(4), 0, wcap3(5), 0, wcap3(6), 0, _report)
                     ReportPrinter.ApplyFormatting(_report, 0, 0)
                 End If
 

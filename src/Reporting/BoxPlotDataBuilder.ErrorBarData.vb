@@ -253,7 +253,7 @@ Namespace Reporting
                 ' never in batch mode.
                 If _currentRow = 1 AndAlso (BoxPlotInput.SPL.EditInteractive <> 0 And Not ReportSettings.IsBatchMode) Then
                     BoxPlotFrm1 = AppContext.ActiveDocument.BoxPlotFrm()
-                    AppContext.ActiveDocument.BoxPlotFrm().ProcDataInputType = CType(BoxPlotInput.SPL.ProcDataInputType, FENBEFEN.Enums._ProcDataInputType)
+                    AppContext.ActiveDocument.BoxPlotFrm().ProcDataInputType = BoxPlotInput.SPL.ProcDataInputType
                     AppContext.ActiveDocument.BoxPlotFrm().Formtype = BoxPlotInput.SPL.Formtype
                     BoxPlotFrm1.BoxPlot.SPL = CType(BoxPlotInput.SPL.Clone, ScatterPlots.SpInParmsType)
                     BoxPlotFrm1.BoxPlot.InString = CStr(Parameters(BoxPlotCount).Values(0))
@@ -283,7 +283,7 @@ Namespace Reporting
 
             Dim PlotStructure As BoxPlotRendering.BoxPlotStructure
             Dim results As New System.ComponentModel.BackgroundWorker
-            PlotStructure.initInStructure(CInt(BoxPlotInput.SPL.Formtype), CType(BoxPlotInput.SPL.ProcDataInputType, FENBEFEN.Enums._ProcDataInputType), BoxPlotInput.InString)
+            PlotStructure.initInStructure(BoxPlotInput.SPL.Formtype, BoxPlotInput.SPL.ProcDataInputType, BoxPlotInput.InString)
 
             BoxPlotRendering.DrawBoxPlot(BoxPlotInput, PlotStructure, results)
 

@@ -191,14 +191,14 @@ Namespace Reporting
 
                                     ' Adds each factor level name once, in the order it is first
                                     ' seen.
-                                    If Not System.Linq.Enumerable.Contains(gd1, CStr(_sections2(sec).WCol(col).Level(row).arLp(grp1))) Then
+                                    If Not System.Linq.Enumerable.Contains(gd1, _sections2(sec).WCol(col).Level(row).arLp(grp1)) Then
                                         BoxPlotInput.SPL.NumGrp1s += 1
-                                        gd1(BoxPlotInput.SPL.NumGrp1s) = CStr(_sections2(sec).WCol(col).Level(row).arLp(grp1))
+                                        gd1(BoxPlotInput.SPL.NumGrp1s) = _sections2(sec).WCol(col).Level(row).arLp(grp1)
                                     End If
 
-                                    If Not System.Linq.Enumerable.Contains(gd2, CStr(_sections2(sec).WCol(col).Level(row).arLp(grp2))) Then
+                                    If Not System.Linq.Enumerable.Contains(gd2, _sections2(sec).WCol(col).Level(row).arLp(grp2)) Then
                                         BoxPlotInput.SPL.NumGrp2s += 1
-                                        gd2(BoxPlotInput.SPL.NumGrp2s) = CStr(_sections2(sec).WCol(col).Level(row).arLp(grp2))
+                                        gd2(BoxPlotInput.SPL.NumGrp2s) = _sections2(sec).WCol(col).Level(row).arLp(grp2)
                                     End If
 
                                     ' The group numbers come from sbLvl, but the names above are

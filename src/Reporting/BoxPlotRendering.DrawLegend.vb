@@ -255,8 +255,8 @@ Namespace Reporting
 
 									SymbolLength = CInt(BP.Legend.Entry(BP.Legend.EntryId).WidthSymbol)
 
-									SymHorzPos = CInt(BP.Legend.Top + BP.Legend.MarginInside(2) _
-										+ BP.Legend.THeightTitle + BP.Legend.SpacingBefore + BP.Legend.Entry(BP.Legend.EntryId).Vert)
+									SymHorzPos = BP.Legend.Top + BP.Legend.MarginInside(2) _
+										+ BP.Legend.THeightTitle + BP.Legend.SpacingBefore + BP.Legend.Entry(BP.Legend.EntryId).Vert
 
 
 									' IS THERE A SUPER TITLE ?
@@ -280,7 +280,7 @@ Namespace Reporting
 										' Adding the row's largest title height, rather than this
 										' entry's own, keeps the swatches level in orientation 1
 										' even where an entry has no title.
-										SymHorzPos = CInt(SymHorzPos + BP.Legend.Entry(BP.Legend.EntryId).MaxTitleHeight)
+										SymHorzPos = SymHorzPos + BP.Legend.Entry(BP.Legend.EntryId).MaxTitleHeight
 									End If
 
 									' SymHorzPos holds the top y of this entry. The swatch sits
@@ -573,8 +573,8 @@ Namespace Reporting
 
 													' NOW DRAW THE BOX AND INFO
 
-													SymHorzPos = CInt(BP.Legend.Top + BP.Legend.MarginInside(2) _
-														+ BP.Legend.THeightTitle + BP.Legend.SpacingBefore + BP.Legend.Entry(BP.Legend.EntryId).Vert)
+													SymHorzPos = BP.Legend.Top + BP.Legend.MarginInside(2) _
+														+ BP.Legend.THeightTitle + BP.Legend.SpacingBefore + BP.Legend.Entry(BP.Legend.EntryId).Vert
 
 													' IS THERE A SUPER TITLE
 													If (BP.Legend.TLab(LineCount).CustomTitle = 1 _
@@ -590,7 +590,7 @@ Namespace Reporting
 
 													' INCREASE BY THE MAXIMUM SIZE OF THE GROUP TITLES
 													If (BP.Legend.Orientation = 1) Then
-														SymHorzPos = CInt(SymHorzPos + BP.Legend.Entry(BP.Legend.EntryId).MaxTitleHeight)
+														SymHorzPos = SymHorzPos + BP.Legend.Entry(BP.Legend.EntryId).MaxTitleHeight
 													End If
 
 													SymVertPos = CInt(SymHorzPos + (BoxHeight / 2))
@@ -918,8 +918,8 @@ Namespace Reporting
 
 													' DRAW THE SUPER TITLE
 
-													SymHorzPos = CInt(BP.Legend.Top + BP.Legend.MarginInside(2) + BP.Legend.SpacingBefore _
-														+ BP.Legend.THeightTitle + BP.Legend.Entry(BP.Legend.EntryId).Vert)
+													SymHorzPos = BP.Legend.Top + BP.Legend.MarginInside(2) + BP.Legend.SpacingBefore _
+														+ BP.Legend.THeightTitle + BP.Legend.Entry(BP.Legend.EntryId).Vert
 													If (BP.Legend.TLab(LineCount).CustomTitle = 1 _
 														AndAlso groupCounter = FirstOne) Then
 
@@ -935,7 +935,7 @@ Namespace Reporting
 
 													' INCREASE BY THE MAXIMUM SIZE OF THE GROUP TITLES
 													If (BP.Legend.Orientation = 1) Then
-														SymHorzPos = CInt(SymHorzPos + BP.Legend.Entry(BP.Legend.EntryId).MaxTitleHeight)
+														SymHorzPos = SymHorzPos + BP.Legend.Entry(BP.Legend.EntryId).MaxTitleHeight
 													End If
 
 													Select Case BP.Legend.VertSpacingType

@@ -342,7 +342,7 @@ Partial Module BoxPlotRendering
                         Else : MaxSymbolHeight = GetSize
                         End If
 
-                        SymbolYStart = CInt(Leg.Top + (Leg.MarginInside(2)) + Leg.THeightTitle + Leg.SpacingBefore + Leg.Entry(Leg.EntryId).Vert)
+                        SymbolYStart = Leg.Top + (Leg.MarginInside(2)) + Leg.THeightTitle + Leg.SpacingBefore + Leg.Entry(Leg.EntryId).Vert
 
                         If Leg.VLab(i).CustomTitle = 1 Then
                             TitleWidth = Leg.Entry(Leg.EntryId).WidthEntry
@@ -353,7 +353,7 @@ Partial Module BoxPlotRendering
                             ' so the symbols line up.
                             If Leg.Orientation = 0 Then SymbolYStart = CInt(SymbolYStart + TitleHeight)
                         End If
-                        If Leg.Orientation = 1 Then SymbolYStart = CInt(SymbolYStart + Leg.Entry(Leg.EntryId).MaxTitleHeight)
+                        If Leg.Orientation = 1 Then SymbolYStart = SymbolYStart + Leg.Entry(Leg.EntryId).MaxTitleHeight
 
                         ' The line is drawn horizontally at the middle of the symbol height, since
                         ' both Y arguments are the same value.

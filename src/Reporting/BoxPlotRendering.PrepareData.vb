@@ -32,7 +32,7 @@ Namespace Reporting
                 ' mode. Batch runs go straight to drawing with the stored command.
                 If (Not Temp.SPL.EditInteractive = 0) And Not ReportSettings.IsBatchMode Then
                     BoxPlotForm = AppContext.ActiveDocument.GetBoxPlotForm()
-                    AppContext.ActiveDocument.GetBoxPlotForm().ProcDataInputType = CType(Temp.SPL.ProcDataInputType, _ProcDataInputType)
+                    AppContext.ActiveDocument.GetBoxPlotForm().ProcDataInputType = Temp.SPL.ProcDataInputType
                     AppContext.ActiveDocument.GetBoxPlotForm().FormType = Temp.SPL.Formtype
                     BoxPlotForm.Temp.SPL = CType(Temp.SPL.Clone(), ScatterPlots.SpInParmsType)
                     BoxPlotForm.Temp.InString = CStr(Data.Cmd(0))
@@ -51,7 +51,7 @@ Namespace Reporting
                 ' A new worker is created for each plot and passed to DrawBoxPlot.
                 BW = New System.ComponentModel.BackgroundWorker
 
-                BoxPlot.PreparePlot(Temp.SPL.Formtype, CType(Temp.SPL.ProcDataInputType, _ProcDataInputType), CStr(Data.Cmd(0)))
+                BoxPlot.PreparePlot(Temp.SPL.Formtype, Temp.SPL.ProcDataInputType, CStr(Data.Cmd(0)))
                 Call DrawBoxPlot(Temp, BoxPlot, BW)
             End If
 

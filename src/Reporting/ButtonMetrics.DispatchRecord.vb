@@ -515,7 +515,7 @@ Partial Module ButtonMetrics
                             .Key = fields(8)
                             .Index = CInt(fields(1))
                             .Values(0) = ApplyNumberFormat(fields(9))
-                            .Values(1) = CStr(ChartPresets.GetPresetText(fields(11)))
+                            .Values(1) = ChartPresets.GetPresetText(fields(11))
                             .Values(2) = fields(12)
                             .Values(3) = fields(13)
                             lineNumber = lineNumber + 1
@@ -540,7 +540,7 @@ Partial Module ButtonMetrics
                             .Values(0) = ApplyNumberFormat(fields(9))
                             .Caption = Trim(fields(10))
                             .Values(1) = fields(11)
-                            .Values(2) = CStr(ChartPresets.GetPresetText(fields(12)))
+                            .Values(2) = ChartPresets.GetPresetText(fields(12))
                             .Values(3) = fields(13)
                             .Values(4) = fields(14)
                             .Values(5) = fields(15)
@@ -583,9 +583,9 @@ Partial Module ButtonMetrics
                             .Key = fields(8)
                             .Index = CInt(MathHelper.ParseNumber(fields(1)))
                             .Values(0) = ApplyNumberFormat(fields(9))
-                            .Values(1) = CStr(ChartPresets.GetPresetText(fields(11)))
+                            .Values(1) = ChartPresets.GetPresetText(fields(11))
                             .Values(2) = fields(12)
-                            .Values(3) = CStr(ChartPresets.GetPresetText(fields(13)))
+                            .Values(3) = ChartPresets.GetPresetText(fields(13))
                             .Values(4) = fields(14)
                             .Values(5) = fields(15)
                             lineNumber = lineNumber + 1
@@ -610,7 +610,7 @@ Partial Module ButtonMetrics
                             .Values(0) = ApplyNumberFormat(fields(9))
                             .Caption = Trim(fields(10))
                             .Values(1) = fields(11)
-                            .Values(2) = CStr(ChartPresets.GetPresetText(fields(12)))
+                            .Values(2) = ChartPresets.GetPresetText(fields(12))
                             .Values(3) = fields(13)
                             .Values(4) = fields(14)
                             .Values(5) = fields(15)
@@ -635,7 +635,7 @@ Partial Module ButtonMetrics
                             .Caption = fields(10)
                             .Key = fields(8)
                             .Index = CInt(fields(1))
-                            .Values(0) = CStr(ChartPresets.GetPresetText(fields(9)))
+                            .Values(0) = ChartPresets.GetPresetText(fields(9))
                             .Values(1) = fields(11)
                             .Values(2) = fields(12)
                             lineNumber = lineNumber + 1
@@ -658,7 +658,7 @@ Partial Module ButtonMetrics
                             .Caption = fields(10)
                             .Key = fields(8)
                             .Index = CInt(fields(1))
-                            .Values(0) = CStr(ChartPresets.GetPresetText(fields(9)))
+                            .Values(0) = ChartPresets.GetPresetText(fields(9))
                             .Values(1) = fields(11)
                             .Values(2) = fields(12)
                             .Values(3) = fields(13)
@@ -687,7 +687,7 @@ Partial Module ButtonMetrics
                             .Caption = fields(10)
                             .Key = fields(8)
                             .Index = CInt(fields(1))
-                            .Values(0) = CStr(ChartPresets.GetPresetText(fields(9)))
+                            .Values(0) = ChartPresets.GetPresetText(fields(9))
                             lineNumber = lineNumber + 1
                             If fieldCount > 10 Then
                                 SeriesBuilder.ParseEntry(fields(11), row, cells)
@@ -788,7 +788,7 @@ Partial Module ButtonMetrics
                             .Key = fields(8)
                             .Index = CInt(fields(1))
                             .Values(0) = fields(9)
-                            .Values(1) = CStr(ChartPresets.GetPresetText(fields(11)))
+                            .Values(1) = ChartPresets.GetPresetText(fields(11))
                             If fieldCount > 11 Then
                                 SeriesBuilder.ParseEntry(fields(12), row, cells)
                             End If

@@ -87,16 +87,16 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 						' divided by PrimaryMult. For example, upper 13, center 10 and PrimaryMult
 						' 3 give 1. That makes bands of 7 to 13, 8 to 12 and 9 to 11. If
 						' PrimaryMult is not positive, every band collapses onto the center.
-						TemporaryDouble = ((XbarTypes(TrialCount).XPriLimits.Upper - _chartParams.XCenter(CInt(Math.Abs(XbarTypes(TrialCount).Segment)))) / _chartParams.PrimaryMult)
+						TemporaryDouble = ((XbarTypes(TrialCount).XPriLimits.Upper - _chartParams.XCenter(Math.Abs(XbarTypes(TrialCount).Segment))) / _chartParams.PrimaryMult)
 					Else
 						TemporaryDouble = 0
 					End If
-					XCalc = _chartParams.XCenter(CInt(Math.Abs(XbarTypes(TrialCount).Segment))) + TemporaryDouble * j
-					AddPlotPoint((TrialCount), _chartParams.XCenter(CInt(Math.Abs(XbarTypes(TrialCount).Segment))) + TemporaryDouble * (-j), XCalc, MeanChartData(LineKind).Groups(1))
+					XCalc = _chartParams.XCenter(Math.Abs(XbarTypes(TrialCount).Segment)) + TemporaryDouble * j
+					AddPlotPoint((TrialCount), _chartParams.XCenter(Math.Abs(XbarTypes(TrialCount).Segment)) + TemporaryDouble * (-j), XCalc, MeanChartData(LineKind).Groups(1))
 					LineKind = LineKind + 1
 				Next j
 				
-				AddPlotPoint(TrialCount, _chartParams.XCenter(CInt(Math.Abs(XbarTypes(TrialCount).Segment))), MeanChartData(2).Groups(1))
+				AddPlotPoint(TrialCount, _chartParams.XCenter(Math.Abs(XbarTypes(TrialCount).Segment)), MeanChartData(2).Groups(1))
 				
 			Next TrialCount
 			
@@ -125,13 +125,13 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 			End Select
 			
 			ReDim SigmaValues(2)
-			SigmaValues(1) = _chartParams.axbar(CInt(Math.Abs(XbarTypes(1).Segment)))
+			SigmaValues(1) = _chartParams.axbar(Math.Abs(XbarTypes(1).Segment))
 			' The trend line is a + b * row at the first and last rows. For example, a 10, b 0.5
 			' and rows 1 to 20 give 10.5 and 20.
-			SigmaValues(1) = SigmaValues(1) + _chartParams.bxbar(CInt(Math.Abs(XbarTypes(1).Segment))) * _firstRow
+			SigmaValues(1) = SigmaValues(1) + _chartParams.bxbar(Math.Abs(XbarTypes(1).Segment)) * _firstRow
 			
-			SigmaValues(2) = _chartParams.axbar(CInt(Math.Abs(XbarTypes(_chartParams.obscount).Segment)))
-			SigmaValues(2) = SigmaValues(2) + _chartParams.bxbar(CInt(Math.Abs(XbarTypes(_chartParams.obscount).Segment))) * _lastRow
+			SigmaValues(2) = _chartParams.axbar(Math.Abs(XbarTypes(_chartParams.obscount).Segment))
+			SigmaValues(2) = SigmaValues(2) + _chartParams.bxbar(Math.Abs(XbarTypes(_chartParams.obscount).Segment)) * _lastRow
 			
 			
 			AddPlotPoint((1), SigmaValues(1), MeanChartData(3).Groups(1))

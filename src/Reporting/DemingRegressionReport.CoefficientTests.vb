@@ -17,7 +17,7 @@ Namespace Reporting
             Document.FirstSectionTitle = 1
             ' The grouping variable and this group's label are added only when there is more than
             ' one grouping level; with a single level the title is the plain heading.
-            line = StringTable.GetString(714213) & If(Regression.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(CStr(Regression.GroupingLabels(d)), False), "")
+            line = StringTable.GetString(714213) & If(Regression.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(Regression.GroupingLabels(d), False), "")
             ReportPrinter.WriteSectionTitle(line, 0, Document)
             ReportPrinter.ApplyTabStops(Rulers(4), Document)
             ReportPrinter.ApplyFormatting(Document, 1, 0)
@@ -81,7 +81,7 @@ Namespace Reporting
             ReportPrinter.ApplyTabStops(Rulers(2), Document)
 
             Document.FirstSectionTitle = 1
-            line = StringTable.GetString(634084) & If(Regression.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(CStr(Regression.GroupingLabels(d)), False), "")
+            line = StringTable.GetString(634084) & If(Regression.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(Regression.GroupingLabels(d), False), "")
             ReportPrinter.WriteSectionTitle(line, 0, Document)
             ReportPrinter.ApplyFormatting(Document, 0, 0)
 
@@ -110,7 +110,7 @@ Namespace Reporting
                 ' The array is sized once, outside the loop. Cell 7 is set only for Deming fits,
                 ' so for other kinds it stays empty on every row.
                 ReDim RowValues(7)
-                For i = 1 To CInt(.N)
+                For i = 1 To .N
                     ' Once the current page is past PageLimit, the summary heading is written
                     ' again before the next row.
                     If ReportSettings.PageLayout.CurrentPage > ReportSettings.PageLayout.PageLimit Then WriteObservationsHeader(d)

@@ -27,7 +27,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
         If Regression.NumGroupingLevels <= 1 Then
             temp2 = ""
         Else
-            temp2 = StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(CStr(Regression.GroupingLabels(d)), False)
+            temp2 = StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(Regression.GroupingLabels(d), False)
         End If
         ReportPrinter.WriteSectionHeader(temp1 & temp2, "", 0, Document)
         ReportPrinter.ApplyTabStops(Rulers(6), Document)
@@ -114,7 +114,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
         If Regression.NumGroupingLevels <= 1 Then
             temp2 = ""
         Else
-            temp2 = StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(CStr(Regression.GroupingLabels(d)), False)
+            temp2 = StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(Regression.GroupingLabels(d), False)
         End If
         ReportPrinter.WriteSectionHeader(temp1 & temp2, "", 0, Document)
         ReportPrinter.ApplyTabStops(Rulers(5), Document)

@@ -19,7 +19,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
 		ReportPrinter.ApplyFormatting(Document, 1, 1)
 		' The grouping variable and group label are added only when there is more than one
 		' grouping level.
-		ReportPrinter.WriteSectionHeader(StringTable.GetString(714341) & If(Regression.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(CStr(Regression.GroupingLabels(GrpNum)), False), ""), "", 0, Document)
+		ReportPrinter.WriteSectionHeader(StringTable.GetString(714341) & If(Regression.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(Regression.GroupingLabels(GrpNum), False), ""), "", 0, Document)
 		ReportPrinter.ApplyTabStops(Rulers(5), Document)
 		ReportPrinter.ApplyFormatting(Document, 1, 0)
 		ReportPrinter.WriteRow(StringTable.GetString(198178), 0, StringTable.GetString(50054), 0, StringTable.GetString(50054), 0, StringTable.GetString(1000221), 0, StringTable.GetString(1000221), 0, StringTable.GetString(340985), 0, "", 0, Document)
@@ -42,7 +42,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
 			'Write Data Results
 			ReDim RowValues(6)
 			' When N is zero the loop does not run, but the headings and footer are still written.
-			For RowCnt = 1 To CInt(.N)
+			For RowCnt = 1 To .N
 				' Once the page count passes PageLimit, the title block and column headings are
 				' written again before the next row, so each page has its own headings.
 				If ReportSettings.PageLayout.CurrentPage > ReportSettings.PageLayout.PageLimit Then
@@ -72,7 +72,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
 		'Print Titles
 		ReportPrinter.ApplyTabStops(Rulers(6), Document)
 		ReportPrinter.ApplyFormatting(Document, 1, 1)
-		ReportPrinter.WriteSectionHeader(StringTable.GetString(714360) & If(Regression.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(CStr(Regression.GroupingLabels(GrpNum)), False), ""), "", 0, Document)
+		ReportPrinter.WriteSectionHeader(StringTable.GetString(714360) & If(Regression.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(Regression.GroupingLabels(GrpNum), False), ""), "", 0, Document)
 		ReportPrinter.ApplyTabStops(Rulers(6), Document)
 		ReportPrinter.ApplyFormatting(Document, 1, 0)
 		ReportPrinter.Invoke(StringTable.GetString(198178), 0, StringTable.GetString(50054), 0, StringTable.GetString(340985), 0, StringTable.GetString(1000865), 0, StringTable.GetString(340985), 0, StringTable.GetString(340985), 0, Document)

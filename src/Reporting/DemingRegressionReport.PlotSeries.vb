@@ -42,7 +42,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
                     Arr(I2).X = (Regression.Group(I1).XData(I2) + Regression.Group(I1).YData(I2)) / 2.0#
             End Select
             ' Each point keeps its data-sheet row, and its label text is that row number.
-            Arr(I2).Row = CInt(Regression.Group(I1).Row(I2))
+            Arr(I2).Row = Regression.Group(I1).Row(I2)
             Arr(I2).Text = CStr(Regression.Group(I1).Row(I2))
             ' Every point goes in one group with F and W of 1, so each residual counts once at
             ' equal weight.
@@ -51,7 +51,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
             Arr(I2).W = 1.0#
         Next I2
         ' NumRows tells the plot writer how many of the filled slots to use.
-        PlotParameters.NumRows = CInt(Regression.Group(I1).N)
+        PlotParameters.NumRows = Regression.Group(I1).N
         PlotParameters.EditInteractive = CInt(FormatTable(109).Head(0))
 
         ' A Resid value outside the four kinds leaves ResidLabel unset and the y label unchanged.
@@ -202,27 +202,27 @@ Partial Friend NotInheritable Class DemingRegressionReport
                                 Case 1
                                     ' Values go back to the sheet row recorded for each point, so
                                     ' rows outside this group are not touched here.
-                                    CellWriter.AddWeighted(.YPred_Data(I2), CInt(.Row(I2)), Storage.SV(I3).FCol)
+                                    CellWriter.AddWeighted(.YPred_Data(I2), .Row(I2), Storage.SV(I3).FCol)
                                 Case 2
-                                    CellWriter.AddWeighted(.YPredSE_Data(I2), CInt(.Row(I2)), Storage.SV(I3).FCol)
+                                    CellWriter.AddWeighted(.YPredSE_Data(I2), .Row(I2), Storage.SV(I3).FCol)
                                 Case 3
-                                    CellWriter.AddWeighted(.YPredLCL_Data(I2), CInt(.Row(I2)), Storage.SV(I3).FCol)
+                                    CellWriter.AddWeighted(.YPredLCL_Data(I2), .Row(I2), Storage.SV(I3).FCol)
                                 Case 4
-                                    CellWriter.AddWeighted(.YPredUCL_Data(I2), CInt(.Row(I2)), Storage.SV(I3).FCol)
+                                    CellWriter.AddWeighted(.YPredUCL_Data(I2), .Row(I2), Storage.SV(I3).FCol)
                                 Case 5
-                                    CellWriter.AddWeighted(.Xhat(I2), CInt(.Row(I2)), Storage.SV(I3).FCol)
+                                    CellWriter.AddWeighted(.Xhat(I2), .Row(I2), Storage.SV(I3).FCol)
                                 Case 6
-                                    CellWriter.AddWeighted(.Yhat(I2), CInt(.Row(I2)), Storage.SV(I3).FCol)
+                                    CellWriter.AddWeighted(.Yhat(I2), .Row(I2), Storage.SV(I3).FCol)
                                 Case 7
-                                    CellWriter.AddWeighted(.XResid(I2), CInt(.Row(I2)), Storage.SV(I3).FCol)
+                                    CellWriter.AddWeighted(.XResid(I2), .Row(I2), Storage.SV(I3).FCol)
                                 Case 8
-                                    CellWriter.AddWeighted(.YResid(I2), CInt(.Row(I2)), Storage.SV(I3).FCol)
+                                    CellWriter.AddWeighted(.YResid(I2), .Row(I2), Storage.SV(I3).FCol)
                                 Case 9
-                                    CellWriter.AddWeighted(.RawYResid(I2), CInt(.Row(I2)), Storage.SV(I3).FCol)
+                                    CellWriter.AddWeighted(.RawYResid(I2), .Row(I2), Storage.SV(I3).FCol)
                                 Case 10
-                                    CellWriter.AddWeighted(.WeightedResid(I2), CInt(.Row(I2)), Storage.SV(I3).FCol)
+                                    CellWriter.AddWeighted(.WeightedResid(I2), .Row(I2), Storage.SV(I3).FCol)
                                 Case 11
-                                    CellWriter.AddWeighted(.Weights(I2), CInt(.Row(I2)), Storage.SV(I3).FCol)
+                                    CellWriter.AddWeighted(.Weights(I2), .Row(I2), Storage.SV(I3).FCol)
                             End Select
                         End If
                     Next I3

@@ -24,7 +24,7 @@ Namespace Reporting
             PlotParameters.NumGroups = 1
             ' GroupName is 1-based, and element 0 is left unused.
             ReDim PlotParameters.GroupName(1)
-            PlotParameters.GroupName(1) = CStr(Regression.GroupingLabels(GroupNum))
+            PlotParameters.GroupName(1) = Regression.GroupingLabels(GroupNum)
             PlotParameters.Labels.G = StringTable.GetString(24172)
 
             Dim LevelNum, DetailNum, MeanNum, ResidualNum As Integer
@@ -38,14 +38,14 @@ Namespace Reporting
                     Document.PictureSizeFlag = 12
                     ' The grouping variable and level are added to the title only when more than
                     ' one grouping level exists. Sections 2 and 3 use the same rule.
-                    ReportPrinter.ResolveSettings(Section1Row, StringTable.GetString(714695) & If(Regression.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(CStr(Regression.GroupingLabels(GroupNum)), False), ""), 4, 4, 1, Section1Headers, TextStyle, RowLabels, Rulers, SectionLists, Document)
+                    ReportPrinter.ResolveSettings(Section1Row, StringTable.GetString(714695) & If(Regression.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(Regression.GroupingLabels(GroupNum), False), ""), 4, 4, 1, Section1Headers, TextStyle, RowLabels, Rulers, SectionLists, Document)
                 Case 2
                     If Section2Flag <> 0 Then
                         BuildBlandAltmanPlot(GroupNum)
                     End If
                     Document.FirstSectionTitle = 1
                     Document.PictureSizeFlag = 0
-                    ReportPrinter.ResolveSettings(Section2Row, StringTable.GetString(714869) & If(Regression.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(CStr(Regression.GroupingLabels(GroupNum)), False), ""), 4, 4, 1, Section2Headers, TextStyle, RowLabels, Rulers, SectionLists, Document)
+                    ReportPrinter.ResolveSettings(Section2Row, StringTable.GetString(714869) & If(Regression.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(Regression.GroupingLabels(GroupNum), False), ""), 4, 4, 1, Section2Headers, TextStyle, RowLabels, Rulers, SectionLists, Document)
                 Case 3
                     If Section3GroupFlag <> 0 Then
                         ' Both loops are 1-based. GroupEntries needs GroupLevelCount entries and
@@ -69,7 +69,7 @@ Namespace Reporting
                     End If
                     Document.FirstSectionTitle = 1
                     Document.PictureSizeFlag = 0
-                    ReportPrinter.ResolveSettings(Section3Row, StringTable.GetString(714924) & If(Regression.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(CStr(Regression.GroupingLabels(GroupNum)), False), ""), 4, 4, 1, Section3Headers, TextStyle, RowLabels, Rulers, SectionLists, Document)
+                    ReportPrinter.ResolveSettings(Section3Row, StringTable.GetString(714924) & If(Regression.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(Regression.GroupingLabels(GroupNum), False), ""), 4, 4, 1, Section3Headers, TextStyle, RowLabels, Rulers, SectionLists, Document)
             End Select
         End Sub
 
@@ -81,11 +81,11 @@ Namespace Reporting
             With Regression.Group(GroupNum)
                 ' Points occupy indexes 1 to N, and index 0 keeps default values. With N = 0 the
                 ' loop does not run and only the empty slot 0 exists.
-                ReDim PlotData(CInt(.N))
-                For I = 1 To CInt(.N)
+                ReDim PlotData(.N)
+                For I = 1 To .N
                     PlotData(I).X = .XData(I)
                     PlotData(I).Y = .YData(I)
-                    PlotData(I).Row = CInt(.Row(I))
+                    PlotData(I).Row = .Row(I)
                     PlotData(I).Text = CStr(.Row(I))
                     PlotData(I).Group = 1
                     PlotData(I).F = 1
@@ -93,7 +93,7 @@ Namespace Reporting
                 Next I
 
                 PlotParameters.Formtype = FENBEFEN.Enums._FormType.DemingRegPlotFrm
-                PlotParameters.NumRows = CInt(.N)
+                PlotParameters.NumRows = .N
             End With
             ' FormatTable(102) holds the interactive-edit setting for the scatter plots, and
             ' FormatTable(101) holds their subtype and display options.
@@ -103,7 +103,7 @@ Namespace Reporting
             ' The title prefix from 1001414 is added only for Deming fits.
             PlotParameters.Labels.T = If(Regression.Reg_Type = Reporting.Regression.RegressionKind.Deming, StringTable.GetString(1001414), "") & StringTable.GetString(1001433) & PlotParameters.Labels.Y & StringTable.GetString(567973) & PlotParameters.Labels.X
             ' The group suffix appears only when more than one grouping level exists.
-            PlotParameters.Labels.T2 = If(Regression.NumGroupingLevels > 1, GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(CStr(Regression.GroupingLabels(GroupNum)), False) & StringTable.GetString(191313), "") & StringTable.GetString(1001476)
+            PlotParameters.Labels.T2 = If(Regression.NumGroupingLevels > 1, GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(Regression.GroupingLabels(GroupNum), False) & StringTable.GetString(191313), "") & StringTable.GetString(1001476)
 
             PlotParameters.Deming = CType(Regression.Clone(), Regression.DemingRegType)
             ' Slot 1 of the cloned regression is overwritten with group GroupNum, so the plot form
@@ -134,7 +134,7 @@ Namespace Reporting
             PlotParameters.NumGroups = Regression.NumGroupingLevels
             ReDim PlotParameters.GroupName(PlotParameters.NumGroups)
             For I = 1 To PlotParameters.NumGroups
-                PlotParameters.GroupName(I) = CStr(Regression.GroupingLabels(I))
+                PlotParameters.GroupName(I) = Regression.GroupingLabels(I)
             Next I
 
             PlotParameters.Labels.G = GroupVarText
@@ -167,18 +167,18 @@ Namespace Reporting
                         ' groups. Points go at NumRows + I, and NumRows only advances after the
                         ' loop. For example, groups with N = 5 and N = 3 give a bound of 5, then
                         ' 8, and the second group fills slots 6 to 8.
-                        ReDim Preserve PlotData(CInt(PlotParameters.NumRows + .N))
-                        For I = 1 To CInt(.N)
+                        ReDim Preserve PlotData(PlotParameters.NumRows + .N)
+                        For I = 1 To .N
                             PlotData(PlotParameters.NumRows + I).X = .XData(I)
                             PlotData(PlotParameters.NumRows + I).Y = .YData(I)
-                            PlotData(PlotParameters.NumRows + I).Row = CInt(.Row(I))
+                            PlotData(PlotParameters.NumRows + I).Row = .Row(I)
                             PlotData(PlotParameters.NumRows + I).Text = CStr(.Row(I))
                             PlotData(PlotParameters.NumRows + I).Group = GroupNum
                             PlotData(PlotParameters.NumRows + I).F = 1
                             PlotData(PlotParameters.NumRows + I).W = 1
                         Next I
 
-                        PlotParameters.NumRows = CInt(PlotParameters.NumRows + .N)
+                        PlotParameters.NumRows = PlotParameters.NumRows + .N
                     End If
                 End With
             Next GroupNum
@@ -194,21 +194,21 @@ Namespace Reporting
             Dim I As Integer
 
             With Regression.Group(GroupNum)
-                ReDim PlotData(CInt(.N))
-                For I = 1 To CInt(.N)
+                ReDim PlotData(.N)
+                For I = 1 To .N
                     ' Difference X − Y goes on the vertical axis and the mean on the horizontal
                     ' axis. For example, X = 10 and Y = 8 plot at (9, 2). The labels below name
                     ' XLab before YLab to match this order.
                     PlotData(I).Y = .XData(I) - .YData(I)
                     PlotData(I).X = (.XData(I) + .YData(I)) / 2
-                    PlotData(I).Row = CInt(.Row(I))
+                    PlotData(I).Row = .Row(I)
                     PlotData(I).Text = CStr(.Row(I))
                     PlotData(I).Group = 1
                     PlotData(I).F = 1
                     PlotData(I).W = 1
                 Next I
 
-                PlotParameters.NumRows = CInt(.N)
+                PlotParameters.NumRows = .N
             End With
             ' The Bland-Altman plot reads its settings from FormatTable(105) and FormatTable(104)
             ' instead of 102 and 101.

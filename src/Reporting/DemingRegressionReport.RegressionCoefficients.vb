@@ -24,7 +24,7 @@ Namespace Reporting
 			If Regression.NumGroupingLevels <= 1 Then
 				groupText = ""
 			Else
-				groupText = StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(CStr(Regression.GroupingLabels(d)), False)
+				groupText = StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(Regression.GroupingLabels(d), False)
 			End If
 			Call ReportPrinter.WriteSectionTitle(title & groupText, 0, Document)
 			Call ReportPrinter.ApplyTabStops(Rulers(3), Document)

@@ -28,7 +28,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
 
 		ReportPrinter.ApplyFormatting(Document, 1, 1)
 		Document.FirstSectionTitle = 1
-		ReportPrinter.WriteSectionTitle(StringTable.GetString(634084) & If(Regression.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(CStr(Regression.GroupingLabels(d)), False), ""), 0, Document)
+		ReportPrinter.WriteSectionTitle(StringTable.GetString(634084) & If(Regression.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(Regression.GroupingLabels(d), False), ""), 0, Document)
 
 		Call ReportPrinter.WriteBlankLine(Document)
 		ReportPrinter.ApplyTabStops(Rulers((1)), Document)
@@ -81,7 +81,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
 				A(M, i) = StringTable.GetString(809744)
 				' The count shown is capped at MaxIters. For example, Iters 51 with MaxIters 50
 				' shows 50.
-				A(M, j) = CStr(MathHelper.Min(CInt(.Iters), CInt(Regression.MaxIters))) & StringTable.GetString(325985) & CStr(Regression.MaxIters)
+				A(M, j) = CStr(MathHelper.Min(.Iters, Regression.MaxIters)) & StringTable.GetString(325985) & CStr(Regression.MaxIters)
 				M = M + 1
 				A(M, i) = StringTable.GetString(843118)
 				' An iteration count above MaxIters is read as not converged.

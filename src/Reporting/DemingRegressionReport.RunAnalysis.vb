@@ -326,7 +326,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
 			' and Line2b keep whatever they held before.
 			If Regression.NumGroupingLevels > 1 Then
 				Document.Ptt.Line2a = ResourceStrings.GetText(111410)
-				Document.Ptt.Line2b = CStr(Regression.GroupingLabels(GroupNo))
+				Document.Ptt.Line2b = Regression.GroupingLabels(GroupNo)
 			End If
 			
 			' A group whose coefficients failed gets only its header. It still gets the page break

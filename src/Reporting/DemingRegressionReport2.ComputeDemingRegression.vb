@@ -185,35 +185,35 @@ Partial Friend NotInheritable Class DemingRegressionReport2
 						'Define the number of rows of data.
 						.N += 1
 						' Every weight is 1, so SumWeights ends equal to N.
-						.Weights(CInt(.N)) = 1
-						.SumWeights += .Weights(CInt(.N))
+						.Weights(.N) = 1
+						.SumWeights += .Weights(.N)
 
-						.Row(CInt(.N)) = Row
+						.Row(.N) = Row
 
-						.YData(CInt(.N)) = CDbl(MetaY(MetaYStats(1).VarNo))
-						.SumY += .YData(CInt(.N))
+						.YData(.N) = CDbl(MetaY(MetaYStats(1).VarNo))
+						.SumY += .YData(.N)
 
-						.XData(CInt(.N)) = CDbl(MetaX(MetaXStats(1).VarNo))
-						.SumX += .XData(CInt(.N))
+						.XData(.N) = CDbl(MetaX(MetaXStats(1).VarNo))
+						.SumX += .XData(.N)
 
-						.Diff(CInt(.N)) = .YData(CInt(.N)) - .XData(CInt(.N))
-						.SumD += .Diff(CInt(.N))
+						.Diff(.N) = .YData(.N) - .XData(.N)
+						.SumD += .Diff(.N)
 
 						' The first pair seeds every minimum and maximum.
 						If .N = 1 Then
-							.XMin = .XData(CInt(.N))
-							.YMin = .YData(CInt(.N))
-							.DMinimum = .Diff(CInt(.N))
-							.XMax = .XData(CInt(.N))
-							.YMax = .YData(CInt(.N))
-							.DMaximum = .Diff(CInt(.N))
+							.XMin = .XData(.N)
+							.YMin = .YData(.N)
+							.DMinimum = .Diff(.N)
+							.XMax = .XData(.N)
+							.YMax = .YData(.N)
+							.DMaximum = .Diff(.N)
 						Else
-							If .XMin > .XData(CInt(.N)) Then .XMin = .XData(CInt(.N))
-							If .YMin > .YData(CInt(.N)) Then .YMin = .YData(CInt(.N))
-							If .DMinimum > .Diff(CInt(.N)) Then .DMinimum = .Diff(CInt(.N))
-							If .XMax < .XData(CInt(.N)) Then .XMax = .XData(CInt(.N))
-							If .YMax < .YData(CInt(.N)) Then .YMax = .YData(CInt(.N))
-							If .DMaximum < .Diff(CInt(.N)) Then .DMaximum = .Diff(CInt(.N))
+							If .XMin > .XData(.N) Then .XMin = .XData(.N)
+							If .YMin > .YData(.N) Then .YMin = .YData(.N)
+							If .DMinimum > .Diff(.N) Then .DMinimum = .Diff(.N)
+							If .XMax < .XData(.N) Then .XMax = .XData(.N)
+							If .YMax < .YData(.N) Then .YMax = .YData(.N)
+							If .DMaximum < .Diff(.N) Then .DMaximum = .Diff(.N)
 						End If
 
 					End With
@@ -255,9 +255,9 @@ Partial Friend NotInheritable Class DemingRegressionReport2
 
 					' Copies are sorted below, not the group arrays, because XData and YData must
 					' stay paired for the pairwise slopes and the intercept.
-					Dim sum_d_mean_x(CInt(.N)) As Double
-					Dim sum_d_mean_y(CInt(.N)) As Double
-					Dim DiffArray(CInt(.N)) As Double
+					Dim sum_d_mean_x(.N) As Double
+					Dim sum_d_mean_y(.N) As Double
+					Dim DiffArray(.N) As Double
 					Dim dxx As Double
 					Dim dyy As Double
 					Dim ddiff As Double
@@ -313,17 +313,17 @@ Partial Friend NotInheritable Class DemingRegressionReport2
 					Call ArraySorter.Sort(.N, sum_d_mean_y)
 					Call ArraySorter.Sort(.N, DiffArray)
 
-					.XMedian = Medians.PercentileValue(1, 0.5, CInt(.N), sum_d_mean_x)
-					.YMedian = Medians.PercentileValue(1, 0.5, CInt(.N), sum_d_mean_y)
-					.DMedian = Medians.PercentileValue(1, 0.5, CInt(.N), DiffArray)
+					.XMedian = Medians.PercentileValue(1, 0.5, .N, sum_d_mean_x)
+					.YMedian = Medians.PercentileValue(1, 0.5, .N, sum_d_mean_y)
+					.DMedian = Medians.PercentileValue(1, 0.5, .N, DiffArray)
 
-					.XQ1 = Medians.PercentileValue(1, 0.25, CInt(.N), sum_d_mean_x)
-					.YQ1 = Medians.PercentileValue(1, 0.25, CInt(.N), sum_d_mean_y)
-					.DQ1 = Medians.PercentileValue(1, 0.25, CInt(.N), DiffArray)
+					.XQ1 = Medians.PercentileValue(1, 0.25, .N, sum_d_mean_x)
+					.YQ1 = Medians.PercentileValue(1, 0.25, .N, sum_d_mean_y)
+					.DQ1 = Medians.PercentileValue(1, 0.25, .N, DiffArray)
 
-					.XQ3 = Medians.PercentileValue(1, 0.75, CInt(.N), sum_d_mean_x)
-					.YQ3 = Medians.PercentileValue(1, 0.75, CInt(.N), sum_d_mean_y)
-					.DQ3 = Medians.PercentileValue(1, 0.75, CInt(.N), DiffArray)
+					.XQ3 = Medians.PercentileValue(1, 0.75, .N, sum_d_mean_x)
+					.YQ3 = Medians.PercentileValue(1, 0.75, .N, sum_d_mean_y)
+					.DQ3 = Medians.PercentileValue(1, 0.75, .N, DiffArray)
 
 					If .N > 1 Then
 
@@ -392,8 +392,8 @@ Partial Friend NotInheritable Class DemingRegressionReport2
 						ny = 0
 						Zeros = 0
 						m = 0
-						For xi = 1 To CInt(.N - 1)
-							For xj = xi + 1 To CInt(.N)
+						For xi = 1 To .N - 1
+							For xj = xi + 1 To .N
 
 								x1 = .XData(xi)
 								y1 = .YData(xi)
@@ -566,11 +566,11 @@ Partial Friend NotInheritable Class DemingRegressionReport2
 								End If
 
 								'Begin beta0 computations
-								Dim yDm(CInt(.N)) As Double
-								Dim ydh(CInt(.N)) As Double
-								Dim yDL(CInt(.N)) As Double
+								Dim yDm(.N) As Double
+								Dim ydh(.N) As Double
+								Dim yDL(.N) As Double
 								Dim ytemp As Double
-								For i = 1 To CInt(.N)
+								For i = 1 To .N
 									ytemp = .YData(i)
 									yDm(i) = ytemp - (.Beta(1) * .XData(i))
 									ydh(i) = ytemp - (.BetaLCL(1) * .XData(i))

@@ -30,7 +30,7 @@ Partial Friend NotInheritable Class DemingRegressionReport2
 		If Not (_regression.NumGroupingLevels > 1) Then
 			s2 = ""
 		Else
-			s2 = StringTable.GetString(920663) & _groupColumnName & StringTable.GetString(567839) & ValueFormatter.FormatLabel(CStr(_regression.GroupingLabels(d)), False)
+			s2 = StringTable.GetString(920663) & _groupColumnName & StringTable.GetString(567839) & ValueFormatter.FormatLabel(_regression.GroupingLabels(d), False)
 		End If
 		
 		ReportPrinter.WriteSectionTitle(s & s2, 0, _textDocument)
@@ -134,7 +134,7 @@ Partial Friend NotInheritable Class DemingRegressionReport2
 		If Not (_regression.NumGroupingLevels > 1) Then
 			s2 = ""
 		Else
-			s2 = StringTable.GetString(920663) & _groupColumnName & StringTable.GetString(567839) & ValueFormatter.FormatLabel(CStr(_regression.GroupingLabels(d)), False)
+			s2 = StringTable.GetString(920663) & _groupColumnName & StringTable.GetString(567839) & ValueFormatter.FormatLabel(_regression.GroupingLabels(d), False)
 		End If
 		
 		ReportPrinter.WriteSectionTitle(s & s2, 0, _textDocument)

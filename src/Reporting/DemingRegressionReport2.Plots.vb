@@ -98,7 +98,7 @@ Partial Friend Class DemingRegressionReport2
 			featureEnum2 = _plotParams.Labels.X
 
 			_plotParams.Labels.T = featureEnum & StringTable.GetString(567973) & featureEnum2
-			_plotParams.Labels.T = _plotParams.Labels.T & If(_regression.NumGroupingLevels > 1, StringTable.GetString(920663) & _groupColumnName & StringTable.GetString(567839) & ValueFormatter.FormatLabel(CStr(_regression.GroupingLabels(d)), False), "")
+			_plotParams.Labels.T = _plotParams.Labels.T & If(_regression.NumGroupingLevels > 1, StringTable.GetString(920663) & _groupColumnName & StringTable.GetString(567839) & ValueFormatter.FormatLabel(_regression.GroupingLabels(d), False), "")
 
 			' Residuals are numeric whatever the type of the Y variable.
 			_plotParams.Labels.YVarDataType = DataTypes.DataKind.Number
@@ -143,7 +143,7 @@ Partial Friend Class DemingRegressionReport2
 				_textDocument.FirstSectionTitle = 1
 				_textDocument.PictureSizeFlag = 12
 
-				temp = StringTable.GetString(771638) & If(_regression.NumGroupingLevels > 1, StringTable.GetString(920663) & _groupColumnName & StringTable.GetString(567839) & ValueFormatter.FormatLabel(CStr(_regression.GroupingLabels(e)), False), "")
+				temp = StringTable.GetString(771638) & If(_regression.NumGroupingLevels > 1, StringTable.GetString(920663) & _groupColumnName & StringTable.GetString(567839) & ValueFormatter.FormatLabel(_regression.GroupingLabels(e), False), "")
 
 				ReportPrinter.ResolveSettings(_plotIndex, temp, 4, 4, 1, _groupNames, _sectionIndex, _messageTexts, _rulers, _sections, _textDocument)
 
@@ -155,7 +155,7 @@ Partial Friend Class DemingRegressionReport2
 				_textDocument.FirstSectionTitle = 1
 				_textDocument.PictureSizeFlag = 0
 
-				temp = StringTable.GetString(622494) & If(_regression.NumGroupingLevels > 1, StringTable.GetString(920663) & _groupColumnName & StringTable.GetString(567839) & ValueFormatter.FormatLabel(CStr(_regression.GroupingLabels(e)), False), "")
+				temp = StringTable.GetString(622494) & If(_regression.NumGroupingLevels > 1, StringTable.GetString(920663) & _groupColumnName & StringTable.GetString(567839) & ValueFormatter.FormatLabel(_regression.GroupingLabels(e), False), "")
 
 				ReportPrinter.ResolveSettings(_labelIndex, temp, 4, 4, 1, _columnLabels, _sectionIndex, _messageTexts, _rulers, _sections, _textDocument)
 
@@ -186,7 +186,7 @@ Partial Friend Class DemingRegressionReport2
 			_plotParams.Labels.X = _axisLabels.XLabel
 			_plotParams.Labels.Y = _axisLabels.YLabel
 			_plotParams.Labels.T = StringTable.GetString(1179889) & _plotParams.Labels.Y & StringTable.GetString(567973) & _plotParams.Labels.X
-			_plotParams.Labels.T2 = If(_regression.NumGroupingLevels > 1, _groupColumnName & StringTable.GetString(567839) & ValueFormatter.FormatLabel(CStr(_regression.GroupingLabels(d)), False) & StringTable.GetString(191313), "") & StringTable.GetString(1001476)
+			_plotParams.Labels.T2 = If(_regression.NumGroupingLevels > 1, _groupColumnName & StringTable.GetString(567839) & ValueFormatter.FormatLabel(_regression.GroupingLabels(d), False) & StringTable.GetString(191313), "") & StringTable.GetString(1001476)
 
 			' The copy is modified here, not _regression. Slot 1 receives group d so the plot form
 			' sees the chosen group as its only group, in line with NumGroups = 1.
@@ -247,7 +247,7 @@ Partial Friend Class DemingRegressionReport2
 				If Not .BetaError Then
 					' plotData keeps slot 0 unused, so its upper bound equals the running row
 					' count. NumRows is the write offset and must be advanced only after the copy.
-					ReDim Preserve plotData(CInt((_plotParams.NumRows + .N)))
+					ReDim Preserve plotData(_plotParams.NumRows + .N)
 					For i As Integer = 1 To .N
 						plotData(_plotParams.NumRows + i).X = .XData(i)
 						plotData(_plotParams.NumRows + i).Y = .YData(i)
@@ -257,7 +257,7 @@ Partial Friend Class DemingRegressionReport2
 						plotData(_plotParams.NumRows + i).F = 1
 						plotData(_plotParams.NumRows + i).W = 1
 					Next
-					_plotParams.NumRows = CInt((_plotParams.NumRows + .N))
+					_plotParams.NumRows = _plotParams.NumRows + .N
 				End If
 			End With
 		Next

@@ -31,7 +31,7 @@ Namespace Reporting
             _textDocument.FirstSectionTitle = 1
 
             'Title
-            ReportPrinter.WriteSectionTitle(StringTable.GetString(634084) & If(_regression.NumGroupingLevels > 1, StringTable.GetString(920663) & _groupColumnName & StringTable.GetString(567839) & ValueFormatter.FormatLabel(CStr(_regression.GroupingLabels(GroupIndex)), False), ""), 0, _textDocument)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(634084) & If(_regression.NumGroupingLevels > 1, StringTable.GetString(920663) & _groupColumnName & StringTable.GetString(567839) & ValueFormatter.FormatLabel(_regression.GroupingLabels(GroupIndex), False), ""), 0, _textDocument)
             ReportPrinter.WriteBlankLine(_textDocument)
 
             'Write the Column Headers.
@@ -97,7 +97,7 @@ Namespace Reporting
             _textDocument.FirstSectionTitle = 1
 
             'Title
-            ReportPrinter.WriteSectionTitle(StringTable.GetString(201097) & If(_regression.NumGroupingLevels > 1, StringTable.GetString(920663) & _groupColumnName & StringTable.GetString(567839) & ValueFormatter.FormatLabel(CStr(_regression.GroupingLabels(GroupIndex)), False), ""), 0, _textDocument)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(201097) & If(_regression.NumGroupingLevels > 1, StringTable.GetString(920663) & _groupColumnName & StringTable.GetString(567839) & ValueFormatter.FormatLabel(_regression.GroupingLabels(GroupIndex), False), ""), 0, _textDocument)
             ReportPrinter.WriteBlankLine(_textDocument)
 
             'Write the Column Headers.

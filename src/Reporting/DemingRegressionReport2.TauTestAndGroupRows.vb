@@ -25,7 +25,7 @@ Namespace Reporting
             Else
                 strLabels = StringTable.GetString(920663) + _groupColumnName +
                 StringTable.GetString(567839) +
-                ValueFormatter.FormatLabel(CType(_regression.GroupingLabels(d), String), False)
+                ValueFormatter.FormatLabel(_regression.GroupingLabels(d), False)
             End If
             ReportPrinter.WriteSectionTitle((strText & strLabels), 0, _textDocument)
             ReportPrinter.WriteBlankLine(_textDocument)
@@ -142,7 +142,7 @@ Namespace Reporting
                 Else
                     strLabels = StringTable.GetString(920663) + _groupColumnName +
                                 StringTable.GetString(567839) +
-                                ValueFormatter.FormatLabel(CType(_regression.GroupingLabels(d), String), False)
+                                ValueFormatter.FormatLabel(_regression.GroupingLabels(d), False)
                 End If
                 ReportPrinter.WriteSectionTitle(strText & strLabels, 0, _textDocument)
             End With
@@ -186,7 +186,7 @@ Namespace Reporting
             ReDim _cellValues(7)
 
             With groupdata(d)
-                For f = 1 To CInt(.N)
+                For f = 1 To .N
                     ' Once the page count passes PageLimit, the title and column headers are
                     ' written again before the row.
                     If (ReportSettings.PageLayout.CurrentPage > ReportSettings.PageLayout.PageLimit) Then
@@ -256,7 +256,7 @@ Namespace Reporting
             Else
                 strLabels = StringTable.GetString(920663) + _groupColumnName +
                             StringTable.GetString(567839) +
-                            ValueFormatter.FormatLabel(CType(_regression.GroupingLabels(d), String), False)
+                            ValueFormatter.FormatLabel(_regression.GroupingLabels(d), False)
             End If
             ReportPrinter.WriteSectionHeader((strText & strLabels), "", 0, _textDocument)
             ReportPrinter.ApplyTabStops(_rulers(5), _textDocument)

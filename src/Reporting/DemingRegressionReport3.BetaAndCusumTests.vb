@@ -25,7 +25,7 @@ Namespace Reporting
                 T = ""
             Else
                 T = StringTable.GetString(920663) & GroupVarName & StringTable.GetString(567839) & _
-                    ValueFormatter.FormatLabel(CStr(Analysis.GroupingLabels(GroupIndex)), False)
+                    ValueFormatter.FormatLabel(Analysis.GroupingLabels(GroupIndex), False)
             End If
             Call ReportPrinter.WriteSectionTitle(Title & T, 0, OutputDocument)
             Call ReportPrinter.WriteBlankLine(OutputDocument)
@@ -132,7 +132,7 @@ Namespace Reporting
                 T = ""
             Else
                 T = StringTable.GetString(920663) & GroupVarName & StringTable.GetString(567839) & _
-                    ValueFormatter.FormatLabel(CStr(Analysis.GroupingLabels(GroupIndex)), False)
+                    ValueFormatter.FormatLabel(Analysis.GroupingLabels(GroupIndex), False)
             End If
             Call ReportPrinter.WriteSectionTitle(S & T, 0, OutputDocument)
             Call ReportPrinter.WriteBlankLine(OutputDocument)

@@ -20,7 +20,7 @@ Partial Friend NotInheritable Class DemingRegressionReport3
         OutputDocument.FirstSectionTitle = 1
         ' The group suffix is added only with more than one grouping level. Group must index both
         ' GroupingLabels and Analysis.Group for the same group.
-        ReportPrinter.WriteSectionTitle(StringTable.GetString(634084) & If(Analysis.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarName & StringTable.GetString(567839) & ValueFormatter.FormatLabel(CStr(Analysis.GroupingLabels(Group)), False), ""), 0, OutputDocument)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(634084) & If(Analysis.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarName & StringTable.GetString(567839) & ValueFormatter.FormatLabel(Analysis.GroupingLabels(Group), False), ""), 0, OutputDocument)
         ReportPrinter.WriteBlankLine(OutputDocument)
         ' Tab stops are set again right before the header row, so the header and data rows use
         ' Rulers(1).
@@ -91,7 +91,7 @@ Partial Friend NotInheritable Class DemingRegressionReport3
         ReportPrinter.ApplyTabStops(Rulers(1), OutputDocument)
         ReportPrinter.ApplyFormatting(OutputDocument, 1, 1)
         OutputDocument.FirstSectionTitle = 1
-        ReportPrinter.WriteSectionTitle(StringTable.GetString(201097) & If(Analysis.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarName & StringTable.GetString(567839) & ValueFormatter.FormatLabel(CStr(Analysis.GroupingLabels(Group)), False), ""), 0, OutputDocument)
+        ReportPrinter.WriteSectionTitle(StringTable.GetString(201097) & If(Analysis.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarName & StringTable.GetString(567839) & ValueFormatter.FormatLabel(Analysis.GroupingLabels(Group), False), ""), 0, OutputDocument)
         ReportPrinter.WriteBlankLine(OutputDocument)
 
         Weights = New Double() {0, 0.5, 1.5, 1.5, 1.4, 0.9, 1, 1, 0.4, 0.2}

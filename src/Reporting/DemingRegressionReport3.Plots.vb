@@ -56,28 +56,28 @@ Partial Friend NotInheritable Class DemingRegressionReport3
         Dim x1 As Double
 
         'Recall that Pred = Beta0 + Beta1 * X
-        ReDim plot1(CInt(Analysis.Group(i0).N))
-        For i1 = 1 To CInt(Analysis.Group(i0).N)
+        ReDim plot1(Analysis.Group(i0).N)
+        For i1 = 1 To Analysis.Group(i0).N
             ' x1 is the predicted value. With Beta0 = 2, Beta1 = 0.5, X = 4 and Y = 5, the
             ' prediction is 4 and the residual is 1.
             x1 = Analysis.Group(i0).Beta(0) + Analysis.Group(i0).Beta(1) * Analysis.Group(i0).XData(i1)
             plot1(i1).Y = Analysis.Group(i0).YData(i1) - x1
             plot1(i1).X = Analysis.Group(i0).XData(i1)
-            plot1(i1).Row = CInt(Analysis.Group(i0).Row(i1))
+            plot1(i1).Row = Analysis.Group(i0).Row(i1)
             plot1(i1).Text = Analysis.Group(i0).Row(i1)
             plot1(i1).Group = 1
             plot1(i1).F = 1.0#
             plot1(i1).W = 1.0#
         Next i1
 
-        PlotParameters.NumRows = CInt(Analysis.Group(i0).N)
+        PlotParameters.NumRows = Analysis.Group(i0).N
         PlotParameters.EditInteractive = PlotOptions(109).Values(0) '0:If box is left blank, replace missing data over plot with default value
         PlotParameters.Labels.Y = "Residuals of " & PlotLabels.YName
         v1 = "Residuals of " & PlotLabels.YName
         PlotParameters.Labels.X = PlotLabels.XName
         w1 = PlotParameters.Labels.X
         ' The group suffix is added only when there is more than one grouping level.
-        PlotParameters.Labels.T = v1 & " by " & w1 & If(Analysis.NumGroupingLevels > 1, " of " & GroupVarName & " = " & ValueFormatter.FormatText(CStr(Analysis.GroupingLabels(i0)), False), "")
+        PlotParameters.Labels.T = v1 & " by " & w1 & If(Analysis.NumGroupingLevels > 1, " of " & GroupVarName & " = " & ValueFormatter.FormatText(Analysis.GroupingLabels(i0), False), "")
         PlotParameters.Labels.YVarDataType = DataTypes.DataKind.Number
         PlotParameters.Labels.T2 = "" 'Title line
         PlotParameters.PlotSubType = PlotOptions(108).PlotSubType
@@ -93,7 +93,7 @@ Partial Friend NotInheritable Class DemingRegressionReport3
         PlotParameters.NumGroups = 1
         PlotParameters.GroupName = New String(0 To 1) {}
         ' The single group sits at index 1, matching Group = 1 on the plotted points.
-        PlotParameters.GroupName(1) = CStr(Analysis.GroupingLabels(i1))
+        PlotParameters.GroupName(1) = Analysis.GroupingLabels(i1)
         PlotParameters.Labels.G = "Group"
         Select Case i0
             Case 1 'Detailed summary for one group
@@ -103,7 +103,7 @@ Partial Friend NotInheritable Class DemingRegressionReport3
                 OutputDocument.FirstSectionTitle = 1
                 OutputDocument.PictureSizeFlag = 12
                 ReportPrinter.ResolveSettings(PlotRowIndex, "Summary of the Regression Analysis" &
-                                        If(Analysis.NumGroupingLevels > 1, " of " & GroupVarName & " = " & ValueFormatter.FormatText(CStr(Analysis.GroupingLabels(i1)), False), ""), 4, 4, 1, ReportTitles, RulerCount, OutputLabels, Rulers, Sections, OutputDocument)
+                                        If(Analysis.NumGroupingLevels > 1, " of " & GroupVarName & " = " & ValueFormatter.FormatText(Analysis.GroupingLabels(i1), False), ""), 4, 4, 1, ReportTitles, RulerCount, OutputLabels, Rulers, Sections, OutputDocument)
 
             Case 3 'Residual vs predicted values plot for one group
                 ' Any nonzero SpareCounter10 draws the plot. The report settings below are
@@ -113,7 +113,7 @@ Partial Friend NotInheritable Class DemingRegressionReport3
                 OutputDocument.PictureSizeFlag = 0
                 ' This uses PlotGroupIndex and ColumnHeaders, the same pair passed to WritePlot,
                 ' while case 1 uses PlotRowIndex and ReportTitles as EditPlot does.
-                ReportPrinter.ResolveSettings(PlotGroupIndex, "Residuals of " & PlotLabels.YName & If(Analysis.NumGroupingLevels > 1, " of " & GroupVarName & " = " & ValueFormatter.FormatText(CStr(Analysis.GroupingLabels(i1)), False), ""), 4, 4, 1, ColumnHeaders, RulerCount, OutputLabels, Rulers, Sections, OutputDocument)
+                ReportPrinter.ResolveSettings(PlotGroupIndex, "Residuals of " & PlotLabels.YName & If(Analysis.NumGroupingLevels > 1, " of " & GroupVarName & " = " & ValueFormatter.FormatText(Analysis.GroupingLabels(i1), False), ""), 4, 4, 1, ColumnHeaders, RulerCount, OutputLabels, Rulers, Sections, OutputDocument)
         End Select
     End Sub
     Private Sub BuildGroupDemingPlot(i0 As Integer) 'Creates Plot of the data and the regression line for one group
@@ -122,12 +122,12 @@ Partial Friend NotInheritable Class DemingRegressionReport3
         Dim i1 As Integer
 
         With Analysis.Group(i0)
-            ReDim plot1(CInt(.N))
+            ReDim plot1(.N)
 
-            For i1 = 1 To CInt(.N)
+            For i1 = 1 To .N
                 plot1(i1).X = .XData(i1)
                 plot1(i1).Y = .YData(i1)
-                plot1(i1).Row = CInt(.Row(i1))
+                plot1(i1).Row = .Row(i1)
                 plot1(i1).Text = .Row(i1)
                 plot1(i1).Group = 1
                 plot1(i1).F = 1.0#
@@ -135,12 +135,12 @@ Partial Friend NotInheritable Class DemingRegressionReport3
             Next i1
 
             PlotParameters.Formtype = FENBEFEN.Enums._FormType.DemingRegPlotFrm
-            PlotParameters.NumRows = CInt(.N)
+            PlotParameters.NumRows = .N
             PlotParameters.EditInteractive = PlotOptions(102).Values(0) '0:If box is left blank, replace missing data over plot with default value
             PlotParameters.Labels.X = PlotLabels.XName
             PlotParameters.Labels.Y = PlotLabels.YName
             PlotParameters.Labels.T = "Regression Plot of " & PlotParameters.Labels.Y & " by " & PlotParameters.Labels.X
-            PlotParameters.Labels.T2 = If(Analysis.NumGroupingLevels > 1, GroupVarName & " = " & ValueFormatter.FormatText(CStr(Analysis.GroupingLabels(i0)), False) & "  ", "") & "(Delete points by clicking on them)"
+            PlotParameters.Labels.T2 = If(Analysis.NumGroupingLevels > 1, GroupVarName & " = " & ValueFormatter.FormatText(Analysis.GroupingLabels(i0), False) & "  ", "") & "(Delete points by clicking on them)"
             PlotParameters.Deming = CType(Analysis.Clone(), Regression.DemingRegType)
             ' The chosen group is copied into slot 1 of the cloned analysis, so it matches Group =
             ' 1 on every point in plot1.
@@ -165,7 +165,7 @@ Partial Friend NotInheritable Class DemingRegressionReport3
         ' GroupName is 1-based like GroupingLabels; index 0 is left unused.
         ReDim PlotParameters.GroupName(0 To PlotParameters.NumGroups)
         For i0 = 1 To PlotParameters.NumGroups
-            PlotParameters.GroupName(i0) = CStr(Analysis.GroupingLabels(i0))
+            PlotParameters.GroupName(i0) = Analysis.GroupingLabels(i0)
         Next i0
         PlotParameters.Labels.G = GroupVarName
 
@@ -194,16 +194,16 @@ Partial Friend NotInheritable Class DemingRegressionReport3
                     ' after them. For two groups with N = 5 and 3, plot1 runs 0..8 and group 2
                     ' fills 6..8. Slot 0 is never filled.
                     ReDim Preserve plot1(0 To CInt(PlotParameters.NumRows + .N)) '**NumRows is the accumulated total of rows, pass by pass
-                    For i1 = 1 To CInt(.N)
-                        plot1(CInt(PlotParameters.NumRows + i1)).X = .XData(i1)
-                        plot1(CInt(PlotParameters.NumRows + i1)).Y = .YData(i1)
-                        plot1(CInt(PlotParameters.NumRows + i1)).Row = CInt(.Row(i1))
-                        plot1(CInt(PlotParameters.NumRows + i1)).Text = .Row(i1)
-                        plot1(CInt(PlotParameters.NumRows + i1)).Group = i0
-                        plot1(CInt(PlotParameters.NumRows + i1)).F = 1.0#
-                        plot1(CInt(PlotParameters.NumRows + i1)).W = 1.0#
+                    For i1 = 1 To .N
+                        plot1(PlotParameters.NumRows + i1).X = .XData(i1)
+                        plot1(PlotParameters.NumRows + i1).Y = .YData(i1)
+                        plot1(PlotParameters.NumRows + i1).Row = .Row(i1)
+                        plot1(PlotParameters.NumRows + i1).Text = .Row(i1)
+                        plot1(PlotParameters.NumRows + i1).Group = i0
+                        plot1(PlotParameters.NumRows + i1).F = 1.0#
+                        plot1(PlotParameters.NumRows + i1).W = 1.0#
                     Next i1
-                    PlotParameters.NumRows = CInt(PlotParameters.NumRows + .N) 'Update cumulative number of rows
+                    PlotParameters.NumRows = PlotParameters.NumRows + .N 'Update cumulative number of rows
                 End If
             End With
         Next i0

@@ -206,44 +206,44 @@ Namespace Reporting
                             ' Compute counts and sums.
                             .N += 1
                             ' Every weight is 1, so SumWeights always equals N.
-                            .Weights(CInt(.N)) = 1
-                            .SumWeights += .Weights(CInt(.N))
-                            .Row(CInt(.N)) = ii
+                            .Weights(.N) = 1
+                            .SumWeights += .Weights(.N)
+                            .Row(.N) = ii
 
-                            .YData(CInt(.N)) = CDbl(Yvals(Y_Var(1).VarNo))
-                            .SumY += .YData(CInt(.N))
+                            .YData(.N) = CDbl(Yvals(Y_Var(1).VarNo))
+                            .SumY += .YData(.N)
 
-                            .XData(CInt(.N)) = CDbl(XVals(X_Var(1).VarNo))
-                            .SumX += .XData(CInt(.N))
+                            .XData(.N) = CDbl(XVals(X_Var(1).VarNo))
+                            .SumX += .XData(.N)
 
-                            .Diff(CInt(.N)) = _
-                                .YData(CInt(.N)) - .XData(CInt(.N))
-                            .SumD += .Diff(CInt(.N))
+                            .Diff(.N) = _
+                                .YData(.N) - .XData(.N)
+                            .SumD += .Diff(.N)
 
                             ' The first row of a group seeds the minima and maxima, so no sentinel
                             ' bounds are needed.
                             If .N = 1 Then
-                                .XMin = .XData(CInt(.N))
-                                .YMin = .YData(CInt(.N))
-                                .DMinimum = .Diff(CInt(.N))
+                                .XMin = .XData(.N)
+                                .YMin = .YData(.N)
+                                .DMinimum = .Diff(.N)
 
-                                .XMax = .XData(CInt(.N))
-                                .YMax = .YData(CInt(.N))
-                                .DMaximum = .Diff(CInt(.N))
+                                .XMax = .XData(.N)
+                                .YMax = .YData(.N)
+                                .DMaximum = .Diff(.N)
                             Else
-                                If .XMin > .XData(CInt(.N)) Then _
-                                    .XMin = .XData(CInt(.N))
-                                If .YMin > .YData(CInt(.N)) Then _
-                                    .YMin = .YData(CInt(.N))
-                                If .DMinimum > .Diff(CInt(.N)) Then _
-                                    .DMinimum = .Diff(CInt(.N))
+                                If .XMin > .XData(.N) Then _
+                                    .XMin = .XData(.N)
+                                If .YMin > .YData(.N) Then _
+                                    .YMin = .YData(.N)
+                                If .DMinimum > .Diff(.N) Then _
+                                    .DMinimum = .Diff(.N)
 
-                                If .XMax < .XData(CInt(.N)) Then _
-                                    .XMax = .XData(CInt(.N))
-                                If .YMax < .YData(CInt(.N)) Then _
-                                    .YMax = .YData(CInt(.N))
-                                If .DMaximum < .Diff(CInt(.N)) Then _
-                                    .DMaximum = .Diff(CInt(.N))
+                                If .XMax < .XData(.N) Then _
+                                    .XMax = .XData(.N)
+                                If .YMax < .YData(.N) Then _
+                                    .YMax = .YData(.N)
+                                If .DMaximum < .Diff(.N) Then _
+                                    .DMaximum = .Diff(.N)
                             End If
                         End With
                     Else
@@ -287,11 +287,11 @@ Namespace Reporting
                         GoTo NextStat
                     End If
 
-                    ReDim dData(CInt(.N))
-                    ReDim dData2(CInt(.N))
+                    ReDim dData(.N)
+                    ReDim dData2(.N)
 
                     'deming regression values
-                    ReDim DiffVals(CInt(.N))
+                    ReDim DiffVals(.N)
 
                     .YMean = .SumY / .N
                     .XMean = .SumX / .N
@@ -316,7 +316,7 @@ Namespace Reporting
                     Next i
 
                     'Compute Kendall's coefficient of concordance.
-                    RegressionMethods.ComputeKendallTau(CInt(.N), dData, dData2, .Tau, .TauZ)
+                    RegressionMethods.ComputeKendallTau(.N, dData, dData2, .Tau, .TauZ)
 
                     ' Compute the confidence interval and tests of .Tau.
                     RegressionMethods.ComputeFixedVarianceZInterval(.N, .Tau, Analysis.Alpha_CI, .TauLCL, _
@@ -326,20 +326,20 @@ Namespace Reporting
                     RegressionMethods.ComputeTwoTailedPValue(0, .TauZ, .TauPVal)
 
                     ' Calculate the median.
-                    Call ArraySorter.Sort(CInt(.N), dData)
-                    Call ArraySorter.Sort(CInt(.N), dData2)
-                    Call ArraySorter.Sort(CInt(.N), DiffVals)
-                    .XMedian = Medians.PercentileValue(1, 0.5, CInt(.N), dData)
-                    .YMedian = Medians.PercentileValue(1, 0.5, CInt(.N), dData2)
-                    .DMedian = Medians.PercentileValue(1, 0.5, CInt(.N), DiffVals)
+                    Call ArraySorter.Sort(.N, dData)
+                    Call ArraySorter.Sort(.N, dData2)
+                    Call ArraySorter.Sort(.N, DiffVals)
+                    .XMedian = Medians.PercentileValue(1, 0.5, .N, dData)
+                    .YMedian = Medians.PercentileValue(1, 0.5, .N, dData2)
+                    .DMedian = Medians.PercentileValue(1, 0.5, .N, DiffVals)
 
-                    .XQ1 = Medians.PercentileValue(1, 0.25, CInt(.N), dData)
-                    .YQ1 = Medians.PercentileValue(1, 0.25, CInt(.N), dData2)
-                    .DQ1 = Medians.PercentileValue(1, 0.25, CInt(.N), DiffVals)
+                    .XQ1 = Medians.PercentileValue(1, 0.25, .N, dData)
+                    .YQ1 = Medians.PercentileValue(1, 0.25, .N, dData2)
+                    .DQ1 = Medians.PercentileValue(1, 0.25, .N, DiffVals)
 
-                    .XQ3 = Medians.PercentileValue(1, 0.75, CInt(.N), dData)
-                    .YQ3 = Medians.PercentileValue(1, 0.75, CInt(.N), dData2)
-                    .DQ3 = Medians.PercentileValue(1, 0.75, CInt(.N), DiffVals)
+                    .XQ3 = Medians.PercentileValue(1, 0.75, .N, dData)
+                    .YQ3 = Medians.PercentileValue(1, 0.75, .N, dData2)
+                    .DQ3 = Medians.PercentileValue(1, 0.75, .N, DiffVals)
 
                     If .N > 1 Then
                         ' Sample standard deviations use the N - 1 divisor.
@@ -481,9 +481,9 @@ Namespace Reporting
                         .BetaLCL(1) = Slopes(MathHelper.ComputeLength(LowerIndex + iCnt, 1))
                         .BetaUCL(1) = Slopes(CInt(MathHelper.MinDouble(UpperIndex + iCnt, t1)))
 
-                        ReDim Resid(CInt(.N))
-                        ReDim ResidLCL(CInt(.N))
-                        ReDim ResidUCL(CInt(.N))
+                        ReDim Resid(.N)
+                        ReDim ResidLCL(.N)
+                        ReDim ResidUCL(.N)
                         For i = 1 To .N
                             ' Intercept candidates are the Y values minus slope times X, one set
                             ' for each slope estimate.
@@ -493,9 +493,9 @@ Namespace Reporting
                         Next i
 
                         ' Sort all the values of data.
-                        Call ArraySorter.Sort(CInt(.N), Resid)
-                        Call ArraySorter.Sort(CInt(.N), ResidLCL)
-                        Call ArraySorter.Sort(CInt(.N), ResidUCL)
+                        Call ArraySorter.Sort(.N, Resid)
+                        Call ArraySorter.Sort(.N, ResidLCL)
+                        Call ArraySorter.Sort(.N, ResidUCL)
 
                         ' Get computed values.
                         If MathHelper.IsOdd(.N) Then
@@ -521,7 +521,7 @@ Namespace Reporting
                             dData2(i) = .YData(i)
                         Next i
                         Call Me.ComputePairedTrendTest _
-                            (CInt(.N), dData, dData2, .Beta(0), .Beta(1), _
+                            (.N, dData, dData2, .Beta(0), .Beta(1), _
                              .MaxCusum, .CusumZ, .CusumPValue)
 
                     End If

@@ -17,7 +17,7 @@ Partial Friend NotInheritable Class DemingRegressionReport3
             s2 = ""
         Else
             Const xsi2 As Integer = 920663
-            s2 = StringTable.GetString(xsi2) & GroupVarName & StringTable.GetString(567839) & ValueFormatter.QuoteText(CStr(Analysis.GroupingLabels(d)), False)
+            s2 = StringTable.GetString(xsi2) & GroupVarName & StringTable.GetString(567839) & ValueFormatter.QuoteText(Analysis.GroupingLabels(d), False)
         End If
 
         ReportPrinter.WriteSectionTitle(s & s2, 0, OutputDocument)
@@ -85,7 +85,7 @@ Partial Friend NotInheritable Class DemingRegressionReport3
             s2 = ""
         Else
             Const xsi2 As Integer = 920663
-            s2 = StringTable.GetString(xsi2) & GroupVarName & StringTable.GetString(567839) & ValueFormatter.QuoteText(CStr(Analysis.GroupingLabels(d)), False)
+            s2 = StringTable.GetString(xsi2) & GroupVarName & StringTable.GetString(567839) & ValueFormatter.QuoteText(Analysis.GroupingLabels(d), False)
         End If
 
         ReportPrinter.WriteSectionTitle(s & s2, 0, OutputDocument)
@@ -164,7 +164,7 @@ Partial Friend NotInheritable Class DemingRegressionReport3
             s2 = ""
         Else
             Const xsi2 As Integer = 920663
-            s2 = StringTable.GetString(xsi2) & GroupVarName & StringTable.GetString(567839) & ValueFormatter.QuoteText(CStr(Analysis.GroupingLabels(d)), False)
+            s2 = StringTable.GetString(xsi2) & GroupVarName & StringTable.GetString(567839) & ValueFormatter.QuoteText(Analysis.GroupingLabels(d), False)
         End If
         ReportPrinter.WriteSectionHeader(s & s2, "", 0, OutputDocument)
         ReportPrinter.ApplyTabStops(Rulers(5), OutputDocument)

@@ -30,7 +30,7 @@ Module DistributionEstimators
                     fit.ActualConfidence = prob
                 Next
             Case 8
-                upper = CInt(fit.N)
+                upper = fit.N
                 target = 1 - fit.Alpha
                 For k = 1 To upper
                     count = fit.N - k
@@ -44,7 +44,7 @@ Module DistributionEstimators
                     fit.ActualConfidence = prob
                 Next
             Case 9
-                upper = CInt(fit.N)
+                upper = fit.N
                 target = 1 - fit.Alpha
                 ' Scans from the top rank down, and here BreakPoint is k itself, not k - 1.
                 For k = upper To 1 Step -1

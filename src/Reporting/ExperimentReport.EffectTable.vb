@@ -182,7 +182,7 @@ Partial Friend NotInheritable Class ExperimentReport
                 LoopIndex = MaxParts - 1
                 For RowIndex = 1 To LoopIndex
                     Word = _
-                        CStr(LevelNames(RowIndex)) & _
+                        LevelNames(RowIndex) & _
                         Names(TermIndex)
                     StringUtil.Normalize(Word)
                     DataRows = 0

@@ -90,7 +90,7 @@ Partial Module FilterEngine
                 ' filter icons only when it is True.
                 .DocumentState.Active = True
                 AppContext.ActiveDocument.GridForm.MenuFilterOnOff.Checked = True
-                CType(AppContext.ActiveDocument.GridForm.Toolbar_Filter, Windows.Forms.CheckBox).Checked = True
+                AppContext.ActiveDocument.GridForm.Toolbar_Filter.Checked = True
 
                 If .DocumentState.HasFilter Then
                     If quiet = False Then
@@ -123,7 +123,7 @@ Partial Module FilterEngine
                 End If
 
                 AppContext.ActiveDocument.GridForm.MenuFilterOnOff.Checked = False
-                CType(AppContext.ActiveDocument.GridForm.Toolbar_Filter, Windows.Forms.CheckBox).Checked = False
+                AppContext.ActiveDocument.GridForm.Toolbar_Filter.Checked = False
 
                 ' Hiding flagged cases is offered only while the filter is on. Turning the filter
                 ' off does not unhide rows here.
@@ -269,7 +269,7 @@ Partial Module FilterEngine
                 ShowActiveRowIfHidden()
 
                 AppContext.ActiveDocument.GridForm.MenuView_NoFlagCases.Checked = True
-                CType(AppContext.ActiveDocument.GridForm.Toolbar_NoFlags, Windows.Forms.CheckBox).Checked = True
+                AppContext.ActiveDocument.GridForm.Toolbar_NoFlags.Checked = True
                 AppContext.ActiveDocument.GridForm.GrdFrmLoadedFlag = False
                 AppContext.ActiveDocument.GridForm.GrdFrmLoadedFlag = wasLoaded
             Else
@@ -280,7 +280,7 @@ Partial Module FilterEngine
                 Next
 
                 AppContext.ActiveDocument.GridForm.MenuView_NoFlagCases.Checked = False
-                CType(AppContext.ActiveDocument.GridForm.Toolbar_NoFlags, Windows.Forms.CheckBox).Checked = False
+                AppContext.ActiveDocument.GridForm.Toolbar_NoFlags.Checked = False
                 AppContext.ActiveDocument.GridForm.GrdFrmLoadedFlag = False
                 AppContext.ActiveDocument.GridForm.GrdFrmLoadedFlag = wasLoaded
 

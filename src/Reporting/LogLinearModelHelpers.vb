@@ -496,16 +496,16 @@ Module LogLinearModelHelpers
 
                     'MAKE EQUATION PRETTY
                     If xIndex = 1 And data.Model.Intercept = 1 Then
-                        data.Equations(groupNum) = CStr(betaText)
+                        data.Equations(groupNum) = betaText
                     ElseIf Len(data.Equations(groupNum)) = 0 Then
-                        data.Equations(groupNum) = CStr(betaText) & StringTable.GetString(193246) & label
+                        data.Equations(groupNum) = betaText & StringTable.GetString(193246) & label
                     Else
                         If subModel.Beta(groupNum, xIndex) >= 0 Then
                             data.Equations(groupNum) = data.Equations(groupNum) & StringTable.GetString(339469)
                         Else
                             data.Equations(groupNum) = data.Equations(groupNum) & StringTable.GetString(50054)
                         End If
-                        data.Equations(groupNum) = data.Equations(groupNum) & CStr(betaText) & StringTable.GetString(193246) & label
+                        data.Equations(groupNum) = data.Equations(groupNum) & betaText & StringTable.GetString(193246) & label
                     End If
                 Next xIndex
             End If

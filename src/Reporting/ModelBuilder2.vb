@@ -739,7 +739,7 @@ Namespace Reporting
 					End If
 				Else
 					If Len(iRef) = 0 Then
-						iRef = CStr(ValueFormatter.FormatValue(0, MdlPar.Cat(cCatPos - il).C(_pt_Df(_pt_Jpar).Lvl(ix))))
+						iRef = ValueFormatter.FormatValue(0, MdlPar.Cat(cCatPos - il).C(_pt_Df(_pt_Jpar).Lvl(ix)))
 					Else : iRef = iRef & StringTable.GetString(191313) & ValueFormatter.FormatValue(0, MdlPar.Cat(cCatPos - il).C(_pt_Df(_pt_Jpar).Lvl(ix)))
 					End If
 					Select Case MdlPar.Vars(cCatPos).C_Type

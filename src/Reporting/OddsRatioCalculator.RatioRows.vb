@@ -239,7 +239,7 @@ Partial Module OddsRatioCalculator
         ' Nothing is written unless this limit was hit, as shown by a nonzero flag.
         If (obj.PairFlag = 0) Then Exit Sub
         Dim header As String = StringTable.GetString(1234834) & obj.Variable.Name.ToString & StringTable.GetString(1235032)
-        Dim limitText As String = StringTable.GetString(1235053) & CStr(obj.PairLimit.MaxN) & StringTable.GetString(1235116)
+        Dim limitText As String = StringTable.GetString(1235053) & obj.PairLimit.MaxN & StringTable.GetString(1235116)
         Dim message As String = StringTable.GetString(1235260)
         ReportPrinter.WriteCellValue(header, 0, outputType)
         ReportPrinter.WriteCellValue(limitText, 0, outputType)
@@ -248,7 +248,7 @@ Partial Module OddsRatioCalculator
     Public Sub WriteSecondMaxNHeader(ByRef obj As CategoryModels.ReportOptions, ByRef outputType As ReportTypes.HeType)
         If (obj.MeanFlag = 0) Then Exit Sub
         Dim header As String = StringTable.GetString(1235305) & obj.Variable.Name.ToString & StringTable.GetString(36888)
-        Dim limitText As String = StringTable.GetString(1235515) & CStr(obj.MeanLimit.MaxN) & StringTable.GetString(1235596)
+        Dim limitText As String = StringTable.GetString(1235515) & obj.MeanLimit.MaxN & StringTable.GetString(1235596)
         Dim message As String = StringTable.GetString(1235721)
         ReportPrinter.WriteCellValue(header, 0, outputType)
         ReportPrinter.WriteCellValue(limitText, 0, outputType)
@@ -257,7 +257,7 @@ Partial Module OddsRatioCalculator
     Public Sub WriteCountHeader(ByRef obj As CategoryModels.ReportOptions, ByRef outputType As ReportTypes.HeType)
         If (obj.SumFlag = 0) Then Exit Sub
         Dim header As String = StringTable.GetString(1235796) & obj.Variable.Name.ToString & StringTable.GetString(1235948)
-        Dim limitText As String = StringTable.GetString(1235997) & CStr(obj.MaxSum) & StringTable.GetString(1236032)
+        Dim limitText As String = StringTable.GetString(1235997) & obj.MaxSum & StringTable.GetString(1236032)
         ReportPrinter.WriteCellValue(header, 0, outputType)
         ReportPrinter.WriteCellValue(limitText, 0, outputType)
     End Sub

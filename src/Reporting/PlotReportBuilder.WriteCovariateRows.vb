@@ -62,7 +62,7 @@ Namespace Reporting
                             _outputFields(1) = .Sequence
                             ' Joins the four counts in two pairs. Each pair uses one separator,
                             ' and the two pairs are joined by another.
-                            _outputFields(2) = CStr(.Calibration.Count1) & StringTable.GetString(233980) & CStr(.Calibration.Count2) & StringTable.GetString(119935) & CStr(.Calibration.Count3) & StringTable.GetString(233980) & CStr(.Calibration.Count4)
+                            _outputFields(2) = .Calibration.Count1 & StringTable.GetString(233980) & .Calibration.Count2 & StringTable.GetString(119935) & .Calibration.Count3 & StringTable.GetString(233980) & .Calibration.Count4
                             _outputFields(3) = ValueFormatter.FormatValue(.Calibration.Proportion1, _dataSet.Format)
                             _outputFields(4) = ValueFormatter.FormatValue(.Calibration.Proportion2, _dataSet.Format)
                             _outputFields(5) = ValueFormatter.FormatValue(.UpperLimits(1).Value, _dataSet.Labels(1))

@@ -126,7 +126,7 @@ Module RegressionReports
                             ' Frequency weights become single units, so a shuffle moves one unit
                             ' at a time. For example, a row with Cnt 3 adds three pooled entries
                             ' to its group.
-                            For ndups = 1 To CInt(GP(i).D(k).Cnt)
+                            For ndups = 1 To GP(i).D(k).Cnt
                                 NObsGrp(i) += 1
                                 ncomd += 1
                                 comD(ncomd) = CType(GP(i).D(k).Clone, FitModels.CFDataType)

@@ -55,7 +55,7 @@ Partial Module ReportWriter4
             .Y = value
             .Grp1 = level1
             .Grp2 = level2
-            .Group = (level1 - 1) * CInt(box.SPL.NumGrp2s) + level2
+            .Group = (level1 - 1) * box.SPL.NumGrp2s + level2
             .F = 1
             .W = 1
         End With

@@ -39,7 +39,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
             ' A fresh array per row keeps cells from the previous row from carrying over when a
             ' branch below skips them. Slots 1 to 7 are used; slot 0 is not.
             _rowValues = New Object(7) {}
-            TitleText = Trim(CStr(Entries(_pointIndex).RowLabel))
+            TitleText = Trim(Entries(_pointIndex).RowLabel)
             Select Case Entries(_pointIndex).CensorStatus
                 Case CensorKind.LeftCensored : TitleText = TitleText + StringTable.GetString(352836)
                 Case CensorKind.IntervalCensored : TitleText = TitleText + StringTable.GetString(352833)
