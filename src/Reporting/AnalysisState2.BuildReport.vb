@@ -34,7 +34,7 @@ Partial Friend NotInheritable Class AnalysisState2
 
             ' A score equal to -1.7E+308 always gets the second note, even though it is below
             ' NoteValue; only other scores under NoteValue get the first note.
-            If Not Scores(_itemIndex) = -1.7E+308 And Scores(_itemIndex) < NoteValue Then
+            If Not Scores(_itemIndex) = MissingValue And Scores(_itemIndex) < NoteValue Then
                 _rowValues(8) = StringTable.GetString(199614)
             Else
                 _rowValues(8) = StringTable.GetString(199621)

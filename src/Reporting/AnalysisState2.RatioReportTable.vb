@@ -30,7 +30,7 @@ Partial Friend NotInheritable Class AnalysisState2
 
             ' The sentinel stays unless there are at least two items and a non-negative residual
             ' sum. For one item the limits built from it are left blank.
-            z = -1.7E+308
+            z = MissingValue
             If _sampleSize >= 2 And _residuals(_itemIndex) >= 0 Then
                 ' This is the residual sum over n−1, then a square root. For example, a sum of 8
                 ' with n = 5 gives √2 ≈ 1.414.

@@ -46,7 +46,7 @@ Partial Friend NotInheritable Class AnalysisState2
             _rowValues(7) = ValueFormatter.FormatValue(Eigenvalues(_itemIndex), AppraisalFormat.PVals)
             ' A value of exactly -1.7E+308 is never flagged. Without that test it would fall below
             ' any threshold and be marked significant.
-            If Eigenvalues(_itemIndex) <> -1.7E+308 And Eigenvalues(_itemIndex) < AlternateSignificanceThreshold Then
+            If Eigenvalues(_itemIndex) <> MissingValue And Eigenvalues(_itemIndex) < AlternateSignificanceThreshold Then
                 _rowValues(8) = StringTable.GetString(199614)
             Else
                 _rowValues(8) = StringTable.GetString(199621)

@@ -39,7 +39,7 @@ Partial Friend NotInheritable Class AnalysisState2
 
             ' The value -1.7E+308 is excluded, so it is never marked as below MinValue. Both sides
             ' are evaluated because And does not short-circuit.
-            If Communalities(_itemIndex) <> -1.7E+308 And Communalities(_itemIndex) < MinValue Then
+            If Communalities(_itemIndex) <> MissingValue And Communalities(_itemIndex) < MinValue Then
                 _rowValues(5) = StringTable.GetString(199614)
             Else
                 _rowValues(5) = StringTable.GetString(199621)
@@ -145,7 +145,7 @@ Partial Friend NotInheritable Class AnalysisState2
             _rowValues(7) = ValueFormatter.FormatValue(Loadings(_itemIndex), AppraisalFormat.PVals)
             ' This test uses FootnoteValue as its threshold, while the Spearman section uses
             ' MinValue.
-            If Loadings(_itemIndex) <> -1.7E+308 And Loadings(_itemIndex) < FootnoteValue Then
+            If Loadings(_itemIndex) <> MissingValue And Loadings(_itemIndex) < FootnoteValue Then
                 _rowValues(8) = StringTable.GetString(199614)
             Else
                 _rowValues(8) = StringTable.GetString(199621)

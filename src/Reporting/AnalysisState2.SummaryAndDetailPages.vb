@@ -203,9 +203,9 @@ Namespace Reporting
                 ' Upper-tail p-value of the statistic against df1 and df2.
                 pValue = 1 - NormalDistribution.ComputeRatio(statistic, df1, df2)
             Else
-                statistic = -1.7E+308
-                df2 = -1.7E+308
-                pValue = -1.7E+308
+                statistic = MissingValue
+                df2 = MissingValue
+                pValue = MissingValue
             End If
             _rowValues = New Object(7) {}
             _rowValues(1) = StringTable.GetString(84593)
@@ -213,7 +213,7 @@ Namespace Reporting
             _rowValues(3) = ValueFormatter.FormatValue(df2, AppraisalFormat.TestStats)
             _rowValues(4) = ValueFormatter.FormatValue(statistic, AppraisalFormat.TestStats)
             _rowValues(5) = ValueFormatter.FormatValue(pValue, AppraisalFormat.PVals)
-            If pValue = -1.7E+308 Then
+            If pValue = MissingValue Then
                 _rowValues(6) = ""
             ElseIf pValue < SignificanceLevel Then
                 _rowValues(6) = StringTable.GetString(1299888)

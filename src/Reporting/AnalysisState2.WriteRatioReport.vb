@@ -42,7 +42,7 @@ Partial Friend NotInheritable Class AnalysisState2
             _rowValues(3) = ValueFormatter.FormatValue(_scaleFactor * WeightVector(_itemIndex), AppraisalFormat.RatioStats)
             _rowValues(4) = ValueFormatter.FormatValue(_scaleFactor * ClassWidths(_itemIndex), AppraisalFormat.RatioStats)
             _rowValues(5) = ValueFormatter.FormatValue(_scaleFactor * TransformedValues(_itemIndex), AppraisalFormat.RatioStats)
-            StandDev = -1.7E+308
+            StandDev = MissingValue
             If _sampleSize >= 2 And _residuals(_itemIndex) >= 0 Then
                 StandDev = _residuals(_itemIndex) / (_sampleSize - 1)
                 StandDev = Math.Sqrt(Math.Abs(StandDev))

@@ -41,66 +41,66 @@ Partial Module BoxPlotRendering
                             ' Y is moved only on the first pass. On the second pass it is already
                             ' in axis units.
                             If pass = 1 Then
-                                If .Y <> -1.7E+308 Then
+                                If .Y <> Missing Then
                                     .Y = (.Y - niceMin) * factor + axisMin
                                 End If
                             End If
                             ' Summary error bars span a third of the axis range either side of Y.
                             ' With an axis of 0 to 9 and Y = 5, the bounds are 2 and 8.
-                            If .ErrY.UserDelta <> -1.7E+308 Then
+                            If .ErrY.UserDelta <> Missing Then
                                 .ErrY.UserDelta = (axisMax - axisMin) / 3
                             End If
-                            If .ErrY.UserLowerBound <> -1.7E+308 Then
+                            If .ErrY.UserLowerBound <> Missing Then
                                 .ErrY.UserLowerBound = CDbl(.Y - (axisMax - axisMin) / 3)
                             End If
-                            If .ErrY.UserUpperBound <> -1.7E+308 Then
+                            If .ErrY.UserUpperBound <> Missing Then
                                 .ErrY.UserUpperBound = CDbl(.Y + (axisMax - axisMin) / 3)
                             End If
                             ' The limits for the second pass are gathered over every point's
                             ' non-empty bounds.
-                            If .ErrY.UserUpperBound <> -1.7E+308 Then barMax = Math.Max(barMax, .ErrY.UserUpperBound)
-                            If .ErrY.UserLowerBound <> -1.7E+308 Then barMin = Math.Min(barMin, .ErrY.UserLowerBound)
+                            If .ErrY.UserUpperBound <> Missing Then barMax = Math.Max(barMax, .ErrY.UserUpperBound)
+                            If .ErrY.UserLowerBound <> Missing Then barMin = Math.Min(barMin, .ErrY.UserLowerBound)
                         Case FENBEFEN.Enums._ProcDataInputType.MeansPlot
                             If pass = 1 Then
-                                If .Y <> -1.7E+308 Then
+                                If .Y <> Missing Then
                                     .Y = (.Y - niceMin) * factor + axisMin
                                 End If
                             End If
-                            If .ErrY.UserDelta <> -1.7E+308 Then
+                            If .ErrY.UserDelta <> Missing Then
                                 ' Means plots use a fifth of the axis range. With an axis of 0 to
                                 ' 10 and Y = 5, the bounds are 3 and 7.
                                 .ErrY.UserDelta = (axisMax - axisMin) / 5
                             End If
-                            If .ErrY.UserLowerBound <> -1.7E+308 Then
+                            If .ErrY.UserLowerBound <> Missing Then
                                 .ErrY.UserLowerBound = CDbl(.Y - (axisMax - axisMin) / 5)
                             End If
-                            If .ErrY.UserUpperBound <> -1.7E+308 Then
+                            If .ErrY.UserUpperBound <> Missing Then
                                 .ErrY.UserUpperBound = CDbl(.Y + (axisMax - axisMin) / 5)
                             End If
-                            If .ErrY.UserUpperBound <> -1.7E+308 Then barMax = Math.Max(barMax, .ErrY.UserUpperBound)
-                            If .ErrY.UserLowerBound <> -1.7E+308 Then barMin = Math.Min(barMin, .ErrY.UserLowerBound)
+                            If .ErrY.UserUpperBound <> Missing Then barMax = Math.Max(barMax, .ErrY.UserUpperBound)
+                            If .ErrY.UserLowerBound <> Missing Then barMin = Math.Min(barMin, .ErrY.UserLowerBound)
                         Case FENBEFEN.Enums._ProcDataInputType.DiffsPlot, FENBEFEN.Enums._ProcDataInputType.DiffsPlot1
                             ' When both axis limits share a sign, the range does not include zero.
                             ' Y is then placed at the middle of the axis, so limits of 2 and 8
                             ' give Y = 5.
-                            If pass = 1 AndAlso .Y <> -1.7E+308 AndAlso ((axisMax > 0 And axisMin > 0) Or (axisMax < 0 And axisMin < 0)) Then
+                            If pass = 1 AndAlso .Y <> Missing AndAlso ((axisMax > 0 And axisMin > 0) Or (axisMax < 0 And axisMin < 0)) Then
                                 .Y = (axisMax + axisMin) / 2
                             End If
-                            If .ErrY.UserDelta <> -1.7E+308 Then
+                            If .ErrY.UserDelta <> Missing Then
                                 .ErrY.UserDelta = (axisMax - axisMin) / 3
                             End If
-                            If .ErrY.UserLowerBound <> -1.7E+308 Then
+                            If .ErrY.UserLowerBound <> Missing Then
                                 ' Bounds sit a third of the axis range either side of the possibly
                                 ' recentred Y.
                                 .ErrY.UserLowerBound = CDbl(.Y - (axisMax - axisMin) / 3)
                             End If
-                            If .ErrY.UserUpperBound <> -1.7E+308 Then
+                            If .ErrY.UserUpperBound <> Missing Then
                                 .ErrY.UserUpperBound = CDbl(.Y + (axisMax - axisMin) / 3)
                             End If
-                            If .ErrY.UserUpperBound <> -1.7E+308 Then barMax = Math.Max(barMax, .ErrY.UserUpperBound)
-                            If .ErrY.UserLowerBound <> -1.7E+308 Then barMin = Math.Min(barMin, .ErrY.UserLowerBound)
+                            If .ErrY.UserUpperBound <> Missing Then barMax = Math.Max(barMax, .ErrY.UserUpperBound)
+                            If .ErrY.UserLowerBound <> Missing Then barMin = Math.Min(barMin, .ErrY.UserLowerBound)
                         Case Else
-                            If .Y <> -1.7E+308 Then
+                            If .Y <> Missing Then
                                 .Y = (.Y - niceMin) * factor + axisMin
                             End If
                             ' Forces the Do loop to end after this pass.

@@ -239,7 +239,7 @@ Partial Module BoxPlotRendering
                         Call PlotWriter2.ProcessCellData(BoxParm.XYData(z).Y, MaxNumVert, Min2YData, Max2YData, YValue, YOutOfRange)
                         ' Rows whose Y came back as the -1.7E+308 sentinel add no observations and
                         ' do not widen the X range.
-                        If YValue <> -1.7E+308 Then
+                        If YValue <> Missing Then
 
                             ' Each source row is expanded into F identical observations, so N and
                             ' the box statistics are frequency weighted. CInt rounds half to even,

@@ -260,19 +260,19 @@ Partial Module BoxPlotRendering
         ' Set maximum and minimum for each axis
         ' Get maximum and minimum for this axis from user-specified max and min values
 
-        If (axis.Ref.MaxLine <> -1.7E+308 And axis.Ref.MaxLine <> ReportSettings.NOT_A_NUMBER_LNGINT) Then
+        If (axis.Ref.MaxLine <> Missing And axis.Ref.MaxLine <> ReportSettings.NOT_A_NUMBER_LNGINT) Then
             maxValue = MathHelper.ComputeLength(axis.Ref.DataMaxNice, axis.Ref.MaxLine)
         End If
 
-        If (axis.Ref.MaxRefPt <> -1.7E+308) Then
+        If (axis.Ref.MaxRefPt <> Missing) Then
             maxValue = MathHelper.ComputeLength(maxValue, axis.Ref.MaxRefPt)
         End If
 
-        If (axis.Ref.MinLine <> -1.7E+308 And axis.Ref.MinLine <> ReportSettings.NOT_A_NUMBER_LNGINT) Then
+        If (axis.Ref.MinLine <> Missing And axis.Ref.MinLine <> ReportSettings.NOT_A_NUMBER_LNGINT) Then
             minValue = MathHelper.Min(axis.Ref.DataMinNice, axis.Ref.MinLine)
         End If
 
-        If (axis.Ref.MinRefPt <> -1.7E+308) Then
+        If (axis.Ref.MinRefPt <> Missing) Then
             minValue = MathHelper.Min(minValue, axis.Ref.MinRefPt)
         End If
 
@@ -349,7 +349,7 @@ Partial Module BoxPlotRendering
 
                 Next
 
-                If (axis.Ref.MinPlot = -1.7E+308) Then
+                If (axis.Ref.MinPlot = Missing) Then
 
                     ' Categories sit at whole positions 1 to NMajor, so the default limits of 0.5
                     ' and NMajor + 0.5 leave half a category of margin at each end.
@@ -364,7 +364,7 @@ Partial Module BoxPlotRendering
 
                 End If
 
-                If (axis.Ref.MaxPlot = -1.7E+308) Then
+                If (axis.Ref.MaxPlot = Missing) Then
                     axis.Ref.Maximum = (axis.Ref.NMajor + 0.5)
                 Else
                     axis.Ref.Maximum = axis.Ref.MaxPlot
@@ -375,14 +375,14 @@ Partial Module BoxPlotRendering
 
                 ' Linear
 
-                If (axis.Ref.MinPlot = -1.7E+308) Then
+                If (axis.Ref.MinPlot = Missing) Then
                     axis.Ref.Minimum = minValue
                 Else
                     axis.Ref.Minimum = axis.Ref.MinPlot
                     userLimits = 1
                 End If
 
-                If (axis.Ref.MaxPlot = -1.7E+308) Then
+                If (axis.Ref.MaxPlot = Missing) Then
                     axis.Ref.Maximum = maxValue
                 Else
                     axis.Ref.Maximum = axis.Ref.MaxPlot
@@ -391,14 +391,14 @@ Partial Module BoxPlotRendering
 
             Case 2
 
-                If (axis.Ref.MinPlot = -1.7E+308) Then
+                If (axis.Ref.MinPlot = Missing) Then
                     axis.Ref.Minimum = minValue
                 Else
                     axis.Ref.Minimum = axis.Ref.MinPlot
                     userLimits = 1
                 End If
 
-                If (axis.Ref.MaxPlot = -1.7E+308) Then
+                If (axis.Ref.MaxPlot = Missing) Then
                     axis.Ref.Maximum = maxValue
                 Else
                     axis.Ref.Maximum = axis.Ref.MaxPlot
@@ -735,7 +735,7 @@ Partial Module BoxPlotRendering
                     .Mean = (groupSum(group) / groupCount)
                 Else
                     ' An empty group gets the unset marker instead of a division by zero.
-                    .Mean = -1.7E+308
+                    .Mean = Missing
                 End If
 
                 ' Upper quartile
@@ -892,13 +892,13 @@ Partial Module BoxPlotRendering
 
                     ' A missing high or low is replaced by the mean and flagged, so that side of
                     ' the bar has zero length.
-                    If (errBar.ErrHigh(group) = -1.7E+308) Then
+                    If (errBar.ErrHigh(group) = Missing) Then
 
                         errBar.ErrHigh(group) = errBar.Mean(group)
                         errBar.ErrHighMissing(group) = True
                     End If
 
-                    If (errBar.ErrLow(group) = -1.7E+308) Then
+                    If (errBar.ErrLow(group) = Missing) Then
                         errBar.ErrLow(group) = errBar.Mean(group)
                         errBar.ErrLowMissing(group) = True
                     End If

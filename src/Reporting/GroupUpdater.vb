@@ -11,7 +11,7 @@ Partial Module GroupUpdater
     ''' domain.
     ''' </summary>
     Public Function TransformValue(ByVal inn As Integer, ByVal x As Double, ByVal add As Double, ByVal mult As Double) As Double
-        If x = -1.7E+308 Then Return -1.7E+308
+        If x = Missing Then Return Missing
         Return CurveFitRoutines.TransformValue(inn, mult * x + add)
     End Function
 

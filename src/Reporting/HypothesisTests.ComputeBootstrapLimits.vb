@@ -69,8 +69,8 @@ Partial Module HypothesisTests
             If (2.0# / withMean > k) Then
                 t = 0
                 u = 0
-                m.LCL(f) = -1.7E+308
-                m.UCL(f) = -1.7E+308
+                m.LCL(f) = Missing
+                m.UCL(f) = Missing
                 GoTo continue_next
             End If
 

@@ -66,9 +66,9 @@ Public Sub ComputeMannWhitney(ByRef d As Boundaries.MannWhitneytype)
         Else 'if N1, N2 > 20
             ' This large negative value marks the exact probabilities as not computed when either
             ' group exceeds 20.
-            d.ExactProb.Upper = -1.7E+308
-            d.ExactProb.Lower = -1.7E+308
-            d.ExactProb.Both = -1.7E+308
+            d.ExactProb.Upper = Missing
+            d.ExactProb.Lower = Missing
+            d.ExactProb.Both = Missing
         End If 'if N1,N2 <= 20
 
         'calculate the mean, standard deviation, z and prob(z)

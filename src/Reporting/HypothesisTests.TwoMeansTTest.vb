@@ -252,20 +252,20 @@ Partial Module HypothesisTests
                 Case 3
                     temp(1) = "Bias"
                     ' -1.7E+308 is passed through unchanged rather than used in the subtraction.
-                    If BootData.Value <> -1.7E+308 And BootData.Mean <> -1.7E+308 Then
+                    If BootData.Value <> Missing And BootData.Mean <> Missing Then
                         dummy = BootData.Mean - BootData.Value
                     Else
-                        dummy = -1.7E+308
+                        dummy = Missing
                     End If
                     temp(2) = ValueFormatter.FormatValue(dummy, ColHead)
 
                 Case 4
-                    If BootData.Value <> -1.7E+308 And BootData.Mean <> -1.7E+308 Then
+                    If BootData.Value <> Missing And BootData.Mean <> Missing Then
                         ' Bias-corrected = Value - (Mean - Value). Example: Value 10, Mean 10.4
                         ' gives 9.6.
                         dummy = BootData.Value - (BootData.Mean - BootData.Value)
                     Else
-                        dummy = -1.7E+308
+                        dummy = Missing
                     End If
                     temp(1) = "Bias Corrected Value"
                     temp(2) = ValueFormatter.FormatValue(dummy, ColHead)
@@ -324,19 +324,19 @@ Partial Module HypothesisTests
 
                 Case 3
                     temp(1) = "Bias"
-                    If BootData.Value <> -1.7E+308 And BootData.Mean <> -1.7E+308 Then
+                    If BootData.Value <> Missing And BootData.Mean <> Missing Then
                         dummy = BootData.Mean - BootData.Value
                     Else
-                        dummy = -1.7E+308
+                        dummy = Missing
                     End If
                     temp(2) = ValueFormatter.FormatValue(dummy, ColHead)
 
 
                 Case 4
-                    If BootData.Value <> -1.7E+308 And BootData.Mean <> -1.7E+308 Then
+                    If BootData.Value <> Missing And BootData.Mean <> Missing Then
                         dummy = BootData.Value - (BootData.Mean - BootData.Value)
                     Else
-                        dummy = -1.7E+308
+                        dummy = Missing
                     End If
                     temp(1) = "Bias Corrected Value"
                     temp(2) = ValueFormatter.FormatValue(dummy, ColHead)

@@ -287,7 +287,7 @@ Partial Module HypothesisTests
             endText = ValueFormatter.FormatValue(endValue, StringTable.GetString(892355))
             ' Comparing an Object with a Double relies on late binding. An end value equal to
             ' -1.7E+308 is classed as not mature before the cutoff is checked.
-            If endValue = -1.7E+308 Then
+            If endValue = Missing Then
                 status = 1  '  not mature
             ElseIf endValue < cutoff Then
                 status = 2  '  no information
@@ -310,7 +310,7 @@ Partial Module HypothesisTests
         End If
         If VarType(endValue) > 1 Then
             endText = ValueFormatter.FormatValue(endValue, endSuffix)
-            If endValue = -1.7E+308 Then
+            If endValue = Missing Then
                 status = 1  '  not mature
             ElseIf endValue < cutoff Then
                 status = 2  '  no information

@@ -139,8 +139,8 @@ Module TextLayout
     ''' alternative, else "".
     ''' </summary>
     Sub EvaluateTest(ByVal tail As Integer, ByVal probability As Double, ByVal alpha As Double, ByVal rejectText As String, ByVal alternative As String, ByRef result As String, ByRef pValue As Double)
-        pValue = If(probability = -1.7E+308, probability, If(tail = 1, 1 - probability, probability))
-        result = If(pValue <> -1.7E+308 AndAlso pValue <= alpha, rejectText & alternative, "")
+        pValue = If(probability = Missing, probability, If(tail = 1, 1 - probability, probability))
+        result = If(pValue <> Missing AndAlso pValue <= alpha, rejectText & alternative, "")
     End Sub
 
 End Module
