@@ -160,7 +160,7 @@ Namespace FENBEFEN
         d.X = StringTable.GetString(423290)
         d.T = StringTable.GetString(909525) & d.Y
 
-        PlotWriter.DrawLinePlot(PlotWriter.ChartState.SeriesForecast, MathHelper.ComputeLength(SampleSize, TotalLength), e, d, ReportFlag, ReportStep, ParamStartIndex, ParameterNames, DataRows, Panel)
+        PlotWriter.DrawLinePlot(PlotWriter.ChartState.SeriesForecast, MathHelper.Max(SampleSize, TotalLength), e, d, ReportFlag, ReportStep, ParamStartIndex, ParameterNames, DataRows, Panel)
       Catch ex As Exception
         ErrorMessage = StringTable.GetString(909542)
       End Try

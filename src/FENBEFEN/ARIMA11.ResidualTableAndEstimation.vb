@@ -58,7 +58,7 @@ Partial Public NotInheritable Class ARIMA11
 		SeasonalArTermCount = SeasonalArOrder + SeasonalMaOrder * SeasonalOrder + Differencing + SeasonalDifferencing * SeasonalOrder
 		ArTerms = New Double(ArTermCount) {}
 		SeasonalArTerms = New Double(SeasonalArTermCount) {}
-		Dim forecastLength As Integer = MathHelper.ComputeLength(ForecastHorizon, 1)
+		Dim forecastLength As Integer = MathHelper.Max(ForecastHorizon, 1)
 		_marginLeft = forecastLength
 		MaTerms = New Double(_marginLeft) {}
 		ArimaLikelihood.BuildArimaPolynomials(_marginLeft, ArOrder, MaOrder, Differencing, SeasonalDifferencing, SeasonalOrder, SeasonalArOrder, SeasonalMaOrder, ArTermCount, SeasonalArTermCount, CoefficientsA, CoefficientsC, CoefficientsB, CoefficientsD, MaTerms, ArTerms, SeasonalArTerms)

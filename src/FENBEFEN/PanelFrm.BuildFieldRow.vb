@@ -14,7 +14,7 @@ Partial Public NotInheritable Class PanelFrm
     ''' coordinate.
     ''' </summary>
     Private Sub BuildFieldRow(ByVal DimCount As Integer, ByVal ButtonType As Integer, ByVal Current_Item As Integer, ByVal Caption As String, ByVal Tab_Order As Integer, ByVal Left1 As Integer, ByVal FirstVariable As Integer, ByVal FieldHeight As Integer, ByVal FieldWidth As Integer)
-        ' ButtonHeight is used only in the ComputeLength height calls. The find and side buttons
+        ' ButtonHeight is used only in the Max height calls. The find and side buttons
         ' use literal heights.
         Const ButtonHeight As Integer = 24
         Const ButtonSpacer As Integer = 3
@@ -60,9 +60,9 @@ Partial Public NotInheritable Class PanelFrm
                     Else
                         .Left = Left1 + FirstVariable
                     End If
-                    ' The height comes from MathHelper.ComputeLength with ButtonHeight (24). CInt
+                    ' The height comes from MathHelper.Max with ButtonHeight (24). CInt
                     ' rounds the result, sending a .5 fraction to the nearest even number.
-                    .Height = CInt(MathHelper.ComputeLength(FieldHeight, ButtonHeight))
+                    .Height = CInt(MathHelper.Max(FieldHeight, ButtonHeight))
                     .Width = FieldWidth
                     .Tag = ControlDefs(Current_Item).ButtonName
                     .Visible = True
@@ -137,7 +137,7 @@ Partial Public NotInheritable Class PanelFrm
                     Else
                         .Left = Left1 + FirstVariable
                     End If
-                    .Height = CInt(MathHelper.ComputeLength(FieldHeight, ButtonHeight))
+                    .Height = CInt(MathHelper.Max(FieldHeight, ButtonHeight))
                     .Width = FieldWidth
                     .Tag = ControlDefs(Current_Item).ButtonName
                     .Visible = True
@@ -431,7 +431,7 @@ Partial Public NotInheritable Class PanelFrm
                     Else
                         .Left = Left1 + FirstVariable
                     End If
-                    .Height = CInt(MathHelper.ComputeLength(FieldHeight, ButtonHeight))
+                    .Height = CInt(MathHelper.Max(FieldHeight, ButtonHeight))
                     .Width = FieldWidth
                     .Tag = ControlDefs(Current_Item).ButtonName
                     .TabIndex = (ControlDefs(Current_Item).YLocation * Spacing)
@@ -470,7 +470,7 @@ Partial Public NotInheritable Class PanelFrm
                     Else
                         .Left = Left1 + FirstVariable
                     End If
-                    .Height = CInt(MathHelper.ComputeLength(FieldHeight, ButtonHeight))
+                    .Height = CInt(MathHelper.Max(FieldHeight, ButtonHeight))
                     .Width = FieldWidth
                     .Tag = ControlDefs(Current_Item).ButtonName
                     .TabIndex = (ControlDefs(Current_Item).YLocation * Spacing)
@@ -530,7 +530,7 @@ Partial Public NotInheritable Class PanelFrm
                     Else
                         .Left = Left1 + FirstVariable
                     End If
-                    .Height = CInt(MathHelper.ComputeLength(FieldHeight, ButtonHeight))
+                    .Height = CInt(MathHelper.Max(FieldHeight, ButtonHeight))
                     .Width = FieldWidth
                     .TabIndex = (ControlDefs(Current_Item).YLocation * Spacing)
                     .Visible = True
@@ -620,7 +620,7 @@ Partial Public NotInheritable Class PanelFrm
                     Else
                         .Left = Left1 + FirstVariable
                     End If
-                    .Height = CInt(MathHelper.ComputeLength(FieldHeight, ButtonHeight))
+                    .Height = CInt(MathHelper.Max(FieldHeight, ButtonHeight))
                     .Width = FieldWidth
                     .Tag = ControlDefs(Current_Item).ButtonName
                     .Visible = True
@@ -737,7 +737,7 @@ Partial Public NotInheritable Class PanelFrm
                     Else
                         .Left = Left1 + FirstVariable
                     End If
-                    .Height = CInt(MathHelper.ComputeLength(FieldHeight, ButtonHeight))
+                    .Height = CInt(MathHelper.Max(FieldHeight, ButtonHeight))
                     .Width = FieldWidth
                     .Tag = ControlDefs(Current_Item).ButtonName
                     .TabIndex = (ControlDefs(Current_Item).YLocation * Spacing)
@@ -759,7 +759,7 @@ Partial Public NotInheritable Class PanelFrm
                     .Multiline = True
                     .Font = GetSearchTextBox().Font
                     .Left = Left1
-                    .Height = CInt(MathHelper.ComputeLength(FieldHeight, ButtonHeight))
+                    .Height = CInt(MathHelper.Max(FieldHeight, ButtonHeight))
                     .Width = FieldWidth
                     .Tag = ControlDefs(Current_Item).ButtonName
                     .TabIndex = (ControlDefs(Current_Item).YLocation * Spacing)
@@ -862,7 +862,7 @@ Partial Public NotInheritable Class PanelFrm
                     .Multiline = True
                     .Font = GetSearchTextBox().Font
                     .Left = Left1
-                    .Height = CInt(MathHelper.ComputeLength(FieldHeight, ButtonHeight))
+                    .Height = CInt(MathHelper.Max(FieldHeight, ButtonHeight))
                     .Width = FieldWidth
                     .Tag = ControlDefs(Current_Item).ButtonName
                     .Visible = True
@@ -1260,7 +1260,7 @@ Partial Public NotInheritable Class PanelFrm
                     Else
                         .Left = Left1 + FirstVariable
                     End If
-                    .Height = CInt(MathHelper.ComputeLength(FieldHeight, ButtonHeight))
+                    .Height = CInt(MathHelper.Max(FieldHeight, ButtonHeight))
                     .Width = FieldWidth
                     .Tag = ControlDefs(Current_Item).ButtonName
                     .TabIndex = (ControlDefs(Current_Item).YLocation * Spacing)

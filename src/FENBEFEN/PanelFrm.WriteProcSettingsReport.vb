@@ -59,7 +59,7 @@ Partial Public NotInheritable Class PanelFrm
 		Dim StringSize As System.Drawing.SizeF
 		
 		SectionOpen = 0
-		ProcSettings.NumPages = MathHelper.GetPageCount(_spacerTabIndex, NumTabs)
+		ProcSettings.NumPages = MathHelper.Max(_spacerTabIndex, NumTabs)
 		' Pages are used from index 1, so slot 0 is left empty.
 		ReDim ProcSettings.Page(ProcSettings.NumPages)
 		He.FirstSectionTitle = 1

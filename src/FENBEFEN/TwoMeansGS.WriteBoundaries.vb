@@ -26,7 +26,7 @@ Partial Public NotInheritable Class TwoMeansGS
             ' accumulation starts from nothing ahead of look 1.
             _looks(stage).BE.LoSpentCum(0) = 0.0#
 
-            Ic = MathHelper.IncCounter(stage, _sampleCount - 1)
+            Ic = MathHelper.Min(stage, _sampleCount - 1)
 
             i = 0
             ' Settings shared across stages (NumDels, GSDesign, AltHypoStr, AlternativeHypo) are

@@ -24,7 +24,7 @@ Partial Public NotInheritable Class TwoMeansGS
 			Ini = 0
 			' The low spending total for this look starts again from zero on each call.
 			_looks(Index).BE.LoSpentCum(0) = 0 'Accumulates the Low Spending Level
-			Temp = Reporting.MathHelper.Fraction(Index, _sampleCount - 1)
+			Temp = Reporting.MathHelper.Min(Index, _sampleCount - 1)
             With _report
                 .FirstSectionTitle = 1
                 i = 0

@@ -316,7 +316,7 @@ Partial Public NotInheritable Class TwoMeansGSa
 		Next 
 		
 		
-        PowerAsND = MathHelper.ComputeLength(ProbBeta1, ProbBeta2)
+        PowerAsND = MathHelper.Max(ProbBeta1, ProbBeta2)
 
 		
 	End Sub

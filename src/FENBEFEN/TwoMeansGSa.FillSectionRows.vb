@@ -23,7 +23,7 @@ Partial Public NotInheritable Class TwoMeansGSa
         LogRow = 0
         _looks(Indx).BE.LoSpentCum(0) = 0
 
-        WorkSpDes = MathHelper.SS(Indx, _sectionCount2 - 1)
+        WorkSpDes = MathHelper.Min(Indx, _sectionCount2 - 1)
 
         _report.FirstSectionTitle = 1 '  VAR title is first section title
         g = 0

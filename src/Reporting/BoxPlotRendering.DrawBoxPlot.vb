@@ -172,9 +172,9 @@ Partial Module BoxPlotRendering
                 Call AxisDrawer.CopyAxisParameters(bp.Meta.LoNum, bp.Axis(bp.Meta.LoNum))
                 Call AxisDrawer.CopyAxisParameters(bp.Meta.HiNum, bp.Axis(bp.Meta.HiNum))
 
-                bp.BD.NumGroups = MathHelper.ComputeLength(BoxParm.SPL.NumGroups, 1)
-                bp.BD.NumGrp1s = MathHelper.ComputeLength(BoxParm.SPL.NumGrp1s, 1)
-                bp.BD.NumGrp2s = MathHelper.ComputeLength(BoxParm.SPL.NumGrp2s, 1)
+                bp.BD.NumGroups = MathHelper.Max(BoxParm.SPL.NumGroups, 1)
+                bp.BD.NumGrp1s = MathHelper.Max(BoxParm.SPL.NumGrp1s, 1)
+                bp.BD.NumGrp2s = MathHelper.Max(BoxParm.SPL.NumGrp2s, 1)
 
                 ReDim bp.BD.GroupName(bp.BD.NumGroups)
                 ReDim bp.BD.Grp1Name(bp.BD.NumGrp1s)

@@ -201,15 +201,15 @@ Namespace Reporting
 								Case 0
 									Select Case Task
 										Case 1
-											' The line width is scaled by 1.2 before ComputeLength
+											' The line width is scaled by 1.2 before Max
 											' combines it with the text height. For example, a
 											' 5-pixel line counts as 6.
-											VertSpacing = MathHelper.ComputeLength(TextHeight, BP.Legend.TLab(LineCount).LineWidth * TempPercent)
+											VertSpacing = MathHelper.Max(TextHeight, BP.Legend.TLab(LineCount).LineWidth * TempPercent)
 										Case 2, 3
-											VertSpacing = MathHelper.ComputeLength(BP.Legend.MaxBoxHeight, BP.Legend.TLab(LineCount).LineWidth * TempPercent)
+											VertSpacing = MathHelper.Max(BP.Legend.MaxBoxHeight, BP.Legend.TLab(LineCount).LineWidth * TempPercent)
 									End Select
 								Case 1
-									VertSpacing = MathHelper.ComputeLength(TextHeight, BP.Legend.TLab(LineCount).LineWidth * TempPercent)
+									VertSpacing = MathHelper.Max(TextHeight, BP.Legend.TLab(LineCount).LineWidth * TempPercent)
 							End Select
 
 							' Entry starts with room for 11 records (0 to 10). It is grown to
@@ -521,12 +521,12 @@ Namespace Reporting
 												Case 0
 													Select Case Task
 														Case 1
-															GroupVertSpacing = MathHelper.ComputeLength(TextHeight, BP.Legend.TLab(LineCount).LineWidth * TempPercent)
+															GroupVertSpacing = MathHelper.Max(TextHeight, BP.Legend.TLab(LineCount).LineWidth * TempPercent)
 														Case 2, 3
-															GroupVertSpacing = MathHelper.ComputeLength(BP.Legend.MaxBoxHeight, BP.Legend.TLab(LineCount).LineWidth * TempPercent)
+															GroupVertSpacing = MathHelper.Max(BP.Legend.MaxBoxHeight, BP.Legend.TLab(LineCount).LineWidth * TempPercent)
 													End Select
 												Case 1
-													GroupVertSpacing = MathHelper.ComputeLength(TextHeight, BP.Legend.TLab(LineCount).LineWidth * TempPercent)
+													GroupVertSpacing = MathHelper.Max(TextHeight, BP.Legend.TLab(LineCount).LineWidth * TempPercent)
 											End Select
 
 											'MOVE DOWN ONE LINE AND ACCOUNT FOR BORDERS
@@ -852,18 +852,18 @@ Namespace Reporting
 												Case 0
 													Select Case Task
 														Case 1
-															SymVertSpacing = MathHelper.ComputeLength(TextHeight, BP.Legend.TLab(LineCount).LineWidth * TempPercent)
+															SymVertSpacing = MathHelper.Max(TextHeight, BP.Legend.TLab(LineCount).LineWidth * TempPercent)
 															' MeanHeight combines the text height with 2.8
 															' symbol radii. For example, a radius of 4 gives
 															' 11.2, and TrendLine is half of MeanHeight.
-															MeanHeight = MathHelper.ComputeLength(TextHeight, BoxPlotWhichSymbol.Radius * 2.8)
+															MeanHeight = MathHelper.Max(TextHeight, BoxPlotWhichSymbol.Radius * 2.8)
 														Case 2, 3
-															SymVertSpacing = MathHelper.ComputeLength(BP.Legend.MaxBoxHeight, BP.Legend.TLab(LineCount).LineWidth * TempPercent)
-															MeanHeight = MathHelper.ComputeLength(TextHeight, BoxPlotWhichSymbol.Radius * 2.8)
+															SymVertSpacing = MathHelper.Max(BP.Legend.MaxBoxHeight, BP.Legend.TLab(LineCount).LineWidth * TempPercent)
+															MeanHeight = MathHelper.Max(TextHeight, BoxPlotWhichSymbol.Radius * 2.8)
 													End Select
 												Case 1
-													SymVertSpacing = MathHelper.ComputeLength(TextHeight, BP.Legend.TLab(LineCount).LineWidth * TempPercent)
-													MeanHeight = MathHelper.ComputeLength(TextHeight, BoxPlotWhichSymbol.Radius * 2.8)
+													SymVertSpacing = MathHelper.Max(TextHeight, BP.Legend.TLab(LineCount).LineWidth * TempPercent)
+													MeanHeight = MathHelper.Max(TextHeight, BoxPlotWhichSymbol.Radius * 2.8)
 											End Select
 
 											TrendLine = MeanHeight * 0.5
@@ -876,7 +876,7 @@ Namespace Reporting
 													' The reserved symbol width combines the line length
 													' with half the symbol height. Task 2 stores the
 													' result as WidthSymbol.
-													HalfSym = MathHelper.ComputeLength(LineLength, TrendLine)
+													HalfSym = MathHelper.Max(LineLength, TrendLine)
 
 													If (BP.Legend.TLab(LineCount).ShowVertSpace <> 0) Then _
 													If (groupCounter = LastOne) Then _
@@ -886,7 +886,7 @@ Namespace Reporting
 
 													LineLength = BP.Legend.TLab(LineCount).LineLength
 
-													HalfSym = MathHelper.ComputeLength(LineLength, TrendLine)
+													HalfSym = MathHelper.Max(LineLength, TrendLine)
 
 													'STARTING POSITION FOR THIS RECORD OF THE GROUP NAME STRING
 
@@ -908,7 +908,7 @@ Namespace Reporting
 													' TURN LINE WIDTH INTO INTEGER FOR Group 0
 
 													LineLength = BP.Legend.TLab(LineCount).LineLength
-													EntryHeight = MathHelper.ComputeLength(SymVertSpacing, MeanHeight)
+													EntryHeight = MathHelper.Max(SymVertSpacing, MeanHeight)
 
 													If (BP.Legend.Orientation = 1) Then
 														BoxHeight2 = BP.Legend.Entry(BP.Legend.EntryId).MaxHeight
@@ -944,7 +944,7 @@ Namespace Reporting
 															' middle. A BoxHeight2 of 21 gives 10.
 															TrendLabelTop = CInt(BoxHeight2 / 2.1)
 														Case 0
-															TrendLabelTop = CInt(MathHelper.ComputeLength(SymVertSpacing, BoxHeight2) / 2.1)
+															TrendLabelTop = CInt(MathHelper.Max(SymVertSpacing, BoxHeight2) / 2.1)
 													End Select
 
 													' USE CONNECT SUB TO DRAW THE LINE
@@ -1003,12 +1003,12 @@ Namespace Reporting
 															' In the symbol case, Task 1 steps by the combined
 															' line and symbol height. Tasks 2 and 3 step by
 															' MaxBoxHeight when the type is 0.
-															BP.Legend.VertPosition = CInt(BP.Legend.VertPosition + MathHelper.ComputeLength(SymVertSpacing, MeanHeight))
+															BP.Legend.VertPosition = CInt(BP.Legend.VertPosition + MathHelper.Max(SymVertSpacing, MeanHeight))
 														Case 2, 3
 															BP.Legend.VertPosition = CInt(BP.Legend.VertPosition + BP.Legend.MaxBoxHeight)
 													End Select
 												Case 1
-													BP.Legend.VertPosition = CInt(BP.Legend.VertPosition + MathHelper.ComputeLength(SymVertSpacing, MeanHeight))
+													BP.Legend.VertPosition = CInt(BP.Legend.VertPosition + MathHelper.Max(SymVertSpacing, MeanHeight))
 											End Select
 
 

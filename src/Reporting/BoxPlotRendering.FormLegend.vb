@@ -296,14 +296,14 @@ Partial Module BoxPlotRendering
                             Case 1
                                 ' The line width is padded by 20% before sizing the row. For
                                 ' example, a width of 5 counts as 6.
-                                GetSize = MathHelper.ComputeLength(GetHeight, (.LineWidth * ExtraSpace))
+                                GetSize = MathHelper.Max(GetHeight, (.LineWidth * ExtraSpace))
                             Case 2, 3
                                 ' With spacing type 0, passes 2 and 3 give every row the tallest
                                 ' size found in pass 1, so rows are evenly spaced.
                                 GetSize = Leg.MaxBoxHeight
                         End Select
                     Case 1
-                        GetSize = MathHelper.ComputeLength(GetHeight, (.LineWidth * ExtraSpace))
+                        GetSize = MathHelper.Max(GetHeight, (.LineWidth * ExtraSpace))
                 End Select
 
                 ' The array keeps ten spare slots. For example, EntryId 11 with Entry(0..10) grows

@@ -95,7 +95,7 @@ Partial Module BoxPlotRendering
         Dim iMinorLength As Integer = RangeChecker.LengthRule(d.Axis(iBottom).TickMinor)
 
         ' Add length of tick.
-        d.Meta.AxisLoc(k1) += MathHelper.ComputeLength(iMajorLength, iMinorLength, d.Axis(iBottom).DataTickLength)
+        d.Meta.AxisLoc(k1) += MathHelper.Max(iMajorLength, iMinorLength, d.Axis(iBottom).DataTickLength)
 
         ' Consider the width of the axis line.
         If d.Axis(iBottom).Line.Active Then
@@ -139,7 +139,7 @@ Partial Module BoxPlotRendering
         ' Add length of ticks.
         iMajorLength = RangeChecker.LengthRule(d.Axis(iBottomTitle).TickMajor)
         iMinorLength = RangeChecker.LengthRule(d.Axis(iBottomTitle).TickMinor)
-        iTop += MathHelper.ComputeLength(iMajorLength, iMinorLength, d.Axis(iBottomTitle).DataTickLength)
+        iTop += MathHelper.Max(iMajorLength, iMinorLength, d.Axis(iBottomTitle).DataTickLength)
 
         If d.Axis(iBottomTitle).Ref.Active Then
             ' Add top axis reference line.
@@ -265,7 +265,7 @@ Partial Module BoxPlotRendering
         iMinorLength = RangeChecker.LengthRule(d.Axis(iLeft).TickMinor)
 
         ' Add length of ticks.
-        d.Meta.AxisLoc(iLeft) += MathHelper.ComputeLength(iMajorLength, iMinorLength, d.Axis(iLeft).DataTickLength)
+        d.Meta.AxisLoc(iLeft) += MathHelper.Max(iMajorLength, iMinorLength, d.Axis(iLeft).DataTickLength)
 
         ' Consider the width of the axis line.
         If d.Axis(iLeft).Line.Active Then
@@ -295,7 +295,7 @@ Partial Module BoxPlotRendering
         ' Add width of the right axis line.
         iMajorLength = RangeChecker.LengthRule(d.Axis(iRight).TickMajor)
         iMinorLength = RangeChecker.LengthRule(d.Axis(iRight).TickMinor)
-        iRight1 += MathHelper.ComputeLength(iMajorLength, iMinorLength, d.Axis(iRight).DataTickLength)
+        iRight1 += MathHelper.Max(iMajorLength, iMinorLength, d.Axis(iRight).DataTickLength)
         If d.Axis(iRight).Line.Active Then
             iRight1 += d.Axis(iRight).Line.Group(0).Style.Width / 2
         End If

@@ -41,8 +41,8 @@ Namespace Reporting
             End Select
 
 
-            plot.SPL.NumGrp1s = MathHelper.ComputeLength(limits.NumGroups, 1)
-            plot.SPL.NumGrp2s = MathHelper.ComputeLength(limits.NumSubGroups, 1)
+            plot.SPL.NumGrp1s = MathHelper.Max(limits.NumGroups, 1)
+            plot.SPL.NumGrp2s = MathHelper.Max(limits.NumSubGroups, 1)
 
             plot.SPL.NumGroups = plot.SPL.NumGrp1s * plot.SPL.NumGrp2s
             plot.SPL.NumRows = plot.SPL.NumGroups * limits.NumPointsPerGroup

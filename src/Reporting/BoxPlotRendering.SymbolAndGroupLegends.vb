@@ -225,12 +225,12 @@ Partial Module BoxPlotRendering
                                     ' and 3 use MaxBoxHeight, the largest EntryHeight from pass 1,
                                     ' so with VertSpacingType 0 every entry ends up the same
                                     ' height.
-                                    EntryHeight = MathHelper.ComputeLength(maxTHeight, ExtraSym.Radius * 2.8)
+                                    EntryHeight = MathHelper.Max(maxTHeight, ExtraSym.Radius * 2.8)
                                 Case 2, 3 'Non-parallel layouts after Pass 1
                                     EntryHeight = BoxPlot.Legend.MaxBoxHeight
                             End Select
                         Case 1
-                            EntryHeight = MathHelper.ComputeLength(maxTHeight, ExtraSym.Radius * 2.8)
+                            EntryHeight = MathHelper.Max(maxTHeight, ExtraSym.Radius * 2.8)
                     End Select
 
                     SymbolSpacing = EntryHeight * 0.8
@@ -619,12 +619,12 @@ Partial Module BoxPlotRendering
 								Case 1
 									' The symbol term is 2.8 * radius for each swatch drawn,
 									' one or two as given by SymbolCount.
-									EntryHeight = MathHelper.ComputeLength(maxTHeight, ExtraSym.Radius * 2.8 * SymbolCount)
+									EntryHeight = MathHelper.Max(maxTHeight, ExtraSym.Radius * 2.8 * SymbolCount)
 								Case 2, 3 'Non-parallel layouts after Pass 1
 									EntryHeight = Legend.MaxBoxHeight
 							End Select
 						Case 1
-							EntryHeight = MathHelper.ComputeLength(maxTHeight, ExtraSym.Radius * 2.8 * SymbolCount)
+							EntryHeight = MathHelper.Max(maxTHeight, ExtraSym.Radius * 2.8 * SymbolCount)
 					End Select
 					
 					'Reallocate the entry array if there are more data than originally allocated for

@@ -261,11 +261,11 @@ Partial Module BoxPlotRendering
         ' Get maximum and minimum for this axis from user-specified max and min values
 
         If (axis.Ref.MaxLine <> Missing And axis.Ref.MaxLine <> ReportSettings.NOT_A_NUMBER_LNGINT) Then
-            maxValue = MathHelper.ComputeLength(axis.Ref.DataMaxNice, axis.Ref.MaxLine)
+            maxValue = MathHelper.Max(axis.Ref.DataMaxNice, axis.Ref.MaxLine)
         End If
 
         If (axis.Ref.MaxRefPt <> Missing) Then
-            maxValue = MathHelper.ComputeLength(maxValue, axis.Ref.MaxRefPt)
+            maxValue = MathHelper.Max(maxValue, axis.Ref.MaxRefPt)
         End If
 
         If (axis.Ref.MinLine <> Missing And axis.Ref.MinLine <> ReportSettings.NOT_A_NUMBER_LNGINT) Then
@@ -288,12 +288,12 @@ Partial Module BoxPlotRendering
             ' The last and first parsed entries are taken as the extremes, so the tick lists are
             ' expected in ascending order.
             If (axis.Ref.NMajor > 0) Then
-                maxValue = MathHelper.ComputeLength(maxValue, axis.Ref.XMajor(axis.Ref.NMajor))
+                maxValue = MathHelper.Max(maxValue, axis.Ref.XMajor(axis.Ref.NMajor))
                 minValue = MathHelper.Min(minValue, axis.Ref.XMajor(1))
             End If
 
             If (axis.Ref.NMinor > 0) Then
-                maxValue = MathHelper.ComputeLength(maxValue, axis.Ref.XMinor(axis.Ref.NMinor))
+                maxValue = MathHelper.Max(maxValue, axis.Ref.XMinor(axis.Ref.NMinor))
                 minValue = MathHelper.Min(minValue, axis.Ref.XMinor(1))
             End If
 
@@ -760,9 +760,9 @@ Partial Module BoxPlotRendering
                         .LowerSevere = (.Q25 - (.OuterFence * iqr))
 
                         ' Now approximate quartile positions
-                        halfCount = MathHelper.ComputeLength((groupCount / 2.0#), 1.0#)
-                        quarterCount = MathHelper.ComputeLength((halfCount / 2.0#), 1.0#)
-                        startIndex = MathHelper.ComputeLength(((halfCount + quarterCount) - 2), 1)
+                        halfCount = MathHelper.Max((groupCount / 2.0#), 1.0#)
+                        quarterCount = MathHelper.Max((halfCount / 2.0#), 1.0#)
+                        startIndex = MathHelper.Max(((halfCount + quarterCount) - 2), 1)
                         .UpperAdjacent = values(groupRows(groupCount))
                         For upIndex = startIndex To (groupCount - 1)
                             If ((upIndex Mod 5000) = 0) Then
@@ -784,7 +784,7 @@ Partial Module BoxPlotRendering
                             .UpperAdjacent = .Q75
                         End If
 
-                        startIndex = MathHelper.Min(MathHelper.ComputeLength(((halfCount - quarterCount) + 2), 1), groupCount)
+                        startIndex = MathHelper.Min(MathHelper.Max(((halfCount - quarterCount) + 2), 1), groupCount)
                         .LowerAdjacent = values(groupRows(1))
                         For downIndex = startIndex To 2 Step -1
                             ' This mirrors the upper search, scanning downward for the first value
@@ -811,8 +811,8 @@ Partial Module BoxPlotRendering
                         upperInnerPct = MathHelper.Min((0.75 + (.InnerFencePcnt / 100.0#)), 1.0#)
                         upperOuterPct = MathHelper.Min((upperInnerPct + (.OuterFencePcnt / 100.0#)), 1.0#)
                         ' (can't have below 0%)
-                        lowerInnerPct = MathHelper.ComputeLength((0.25 - (.InnerFencePcnt / 100.0#)), 0.0#)
-                        lowerOuterPct = MathHelper.ComputeLength((lowerInnerPct - (.OuterFencePcnt / 100.0#)), 0.0#)
+                        lowerInnerPct = MathHelper.Max((0.25 - (.InnerFencePcnt / 100.0#)), 0.0#)
+                        lowerOuterPct = MathHelper.Max((lowerInnerPct - (.OuterFencePcnt / 100.0#)), 0.0#)
 
                         ' At 100% the group maximum is used directly rather than a percentile
                         ' lookup.

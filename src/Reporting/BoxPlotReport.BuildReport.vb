@@ -103,7 +103,7 @@ Partial Friend NotInheritable Class BoxPlotReport
         If _inputKind = FENBEFEN.Enums._InputType.RespColGrpCol Then
             CellWriter.ReadVariables(_cells(126).ParagraphValues(0), 0, 0, _degreesOfFreedom, _secondaryFactorTypes)
             ' This must stay at 5 or below, because the loop indexes _factors up to MaxBreaks.
-            _breakParams.MaxBreaks = MathHelper.MinMax(5, _degreesOfFreedom)
+            _breakParams.MaxBreaks = MathHelper.Min(5, _degreesOfFreedom)
             For _factorIndex = 1 To _breakParams.MaxBreaks
                 _factors(_factorIndex).Varin = SpecParser.ReadFirstValue(0, _secondaryFactorTypes(_factorIndex).Var.VarNo.ToString())
             Next _factorIndex

@@ -106,7 +106,7 @@ Namespace Reporting
                             Mean = ((InputGrid(rowIndex + 1, colIndex + 1 - 1) - Ceiling) * (InputGrid(rowIndex + 1, colIndex + 1 - 1) - Ceiling)) / Ceiling
                             RightMargin = RightMargin + Mean
                             ' Yates' correction: |O − E| is reduced by 0.5 before squaring.
-                            StdDev = MathHelper.ComputeLength(0.0#, Math.Abs(CDbl(InputGrid(rowIndex + 1, colIndex + 1 - 1)) - Ceiling) - 0.5)
+                            StdDev = MathHelper.Max(0.0#, Math.Abs(CDbl(InputGrid(rowIndex + 1, colIndex + 1 - 1)) - Ceiling) - 0.5)
                             StdDev = StdDev ^ 2.0# / Ceiling
                             TopMargin = TopMargin + StdDev
                             ' Zero cells add nothing to G² and are skipped, since Log(0) is

@@ -113,8 +113,8 @@ Namespace Reporting
                                     ' Standardised mean, for example xbar 12, center 10 and sigma
                                     ' 2 give Yield 1.
                                     Yield = (SubgroupRows(CurrentRow).xbar - .XCenter(Layer)) / .XSigma(Layer)
-                                    Wavelength = MathHelper.ComputeLength(0, Yield - .CuSumK + Wavelength)      'one-sided Cusums, for model <= X - K
-                                    Frequency = MathHelper.ComputeLength(0, -Yield - .CuSumK + Frequency) 'for model >= -X - K
+                                    Wavelength = MathHelper.Max(0, Yield - .CuSumK + Wavelength)      'one-sided Cusums, for model <= X - K
+                                    Frequency = MathHelper.Max(0, -Yield - .CuSumK + Frequency) 'for model >= -X - K
                                     ' The sums are stored before the restart check below, so the
                                     ' stored point still shows the value that crossed CusumH.
                                     SubgroupRows(CurrentRow).Cusum.Upper = Wavelength

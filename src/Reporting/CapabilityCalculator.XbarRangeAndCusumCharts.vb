@@ -155,8 +155,8 @@ Partial Friend NotInheritable Class CapabilityCalculator
                     ' giving bands at 2±3, 2±2 and 2±1. When PrimaryMult is not positive, r is 0
                     ' and every band collapses onto the centre instead of dividing by it.
                     If QcParams.PrimaryMult > 0 Then r = (SubgroupRows(CurrentRow).Rprilimits.Upper - QcParams.rcenter(SubgroupRows(CurrentRow).Segment)) / QcParams.PrimaryMult Else r = 0
-                    TempPlot(1) = MathHelper.ComputeLength(QcParams.rcenter(SubgroupRows(CurrentRow).Segment) + r * RangeMult, 0)
-                    TempPlot(0) = MathHelper.ComputeLength(QcParams.rcenter(SubgroupRows(CurrentRow).Segment) + r * (-RangeMult), 0)
+                    TempPlot(1) = MathHelper.Max(QcParams.rcenter(SubgroupRows(CurrentRow).Segment) + r * RangeMult, 0)
+                    TempPlot(0) = MathHelper.Max(QcParams.rcenter(SubgroupRows(CurrentRow).Segment) + r * (-RangeMult), 0)
                     DensityPlotTypes.AddPlotPoint(CurrentRow, TempPlot(0), TempPlot(1), PlotLines(TypeOne).Groups(1))
                     TypeOne = CType(CInt(TypeOne) + 1, DensityPlotTypes.PlotLineKind)
                 Next RangeMult

@@ -14,11 +14,11 @@ Partial Friend NotInheritable Class ChartBuilder2
 				Mass = Density
 				Capacity = NormalDistribution.ComputeRangeFactor(ChartParams.mincount(SampleIndex), Weights)
 				Temperature = NormalDistribution.ComputeRangeSpread(ChartParams.mincount(SampleIndex), Coordinates)
-				Velocity = MathHelper.ComputeLength(Mass, Temperature)
+				Velocity = MathHelper.Max(Mass, Temperature)
 				Area = Matrix(SampleIndex, Cluster)
 				OffsetY = Modulus * Plane(SampleIndex, Cluster)
 				Angle = Capacity * Plane(SampleIndex, Cluster)
-				OffsetX = MathHelper.ComputeLength(OffsetY, Angle)
+				OffsetX = MathHelper.Max(OffsetY, Angle)
 				' Slack and Quake take this chart's extents before this subgroup widens them.
 				Slack = Clearance
 				Quake = Margin
@@ -27,12 +27,12 @@ Partial Friend NotInheritable Class ChartBuilder2
 				ScaleX = ChartParams.f1mc
 				Moment = NormalDistribution.ComputeSFactor(ChartParams.mincount(SampleIndex))
 				ScaleY = NormalDistribution.ComputeSSpread(ChartParams.mincount(SampleIndex), Moment)
-				Shear = MathHelper.ComputeLength(Depth, Moment)
-				MaxValue = MathHelper.ComputeLength(ScaleX, ScaleY)
+				Shear = MathHelper.Max(Depth, Moment)
+				MaxValue = MathHelper.Max(ScaleX, ScaleY)
 				Area = Grid(SampleIndex, Cluster)
 				OffsetY = ScaleX * Plane(SampleIndex, Cluster)
 				Angle = ScaleY * Plane(SampleIndex, Cluster)
-				OffsetX = MathHelper.ComputeLength(OffsetY, Angle)
+				OffsetX = MathHelper.Max(OffsetY, Angle)
 				Slack = Bend
 				Quake = Gain
 			End If

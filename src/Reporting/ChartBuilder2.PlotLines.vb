@@ -92,8 +92,8 @@ Partial Friend NotInheritable Class ChartBuilder2
                         temp = 0
                     End If
 
-                    tv1 = MathHelper.ComputeLength(ChartParams.rcenter(Math.Abs(XBars(Column).Segment)) + temp * k, 0)
-                    tv2 = MathHelper.ComputeLength(ChartParams.rcenter(Math.Abs(XBars(Column).Segment)) + temp * (-1 * k), 0)
+                    tv1 = MathHelper.Max(ChartParams.rcenter(Math.Abs(XBars(Column).Segment)) + temp * k, 0)
+                    tv2 = MathHelper.Max(ChartParams.rcenter(Math.Abs(XBars(Column).Segment)) + temp * (-1 * k), 0)
 
                     DensityPlotTypes.AddPlotPoint(Column, tv2, tv1, LP(j).Groups(1))
                     j = j + 1

@@ -19,11 +19,11 @@ Partial Friend NotInheritable Class ChartCalculator
                     ScaleFactor = _
                         NormalDistribution.PsiKPrime2(Parameters.mincount(LayoutRows), LowerBoundCoeffs)
                     'for sigma (interim)
-                    Clearance = MathHelper.ComputeLength(LowerLimitBase, ScaleFactor)
+                    Clearance = MathHelper.Max(LowerLimitBase, ScaleFactor)
                     CenterLine = CenterTable(LayoutRows, ColumnIndex)
                     PrimaryOffset = D3Multiplier * SigmaFactorTable(LayoutRows, ColumnIndex)
 					SecondaryOffset = DampingRatio * SigmaFactorTable(LayoutRows, ColumnIndex)
-                    Settlement = MathHelper.ComputeLength(PrimaryOffset, SecondaryOffset)
+                    Settlement = MathHelper.Max(PrimaryOffset, SecondaryOffset)
 					BoundTrackBottom = MinBoundBottom
 					BoundTrackTop = AngleZ
 					'End if chart type (range)
@@ -34,12 +34,12 @@ Partial Friend NotInheritable Class ChartCalculator
                     AdjustedValue = NormalDistribution.DefineC4(Parameters.mincount(LayoutRows))
                     CrackWidth = _
                         NormalDistribution.DefineC5(Parameters.mincount(LayoutRows), AdjustedValue)
-                    PlateThickness = MathHelper.ComputeLength(PreviousSumA, AdjustedValue)
-                    Curvature = MathHelper.ComputeLength(F1Multiplier, CrackWidth)
+                    PlateThickness = MathHelper.Max(PreviousSumA, AdjustedValue)
+                    Curvature = MathHelper.Max(F1Multiplier, CrackWidth)
                     CenterLine = CenterTableAlt(LayoutRows, ColumnIndex)
                     PrimaryOffset = F1Multiplier * SigmaFactorTable(LayoutRows, ColumnIndex)
 					SecondaryOffset = CrackWidth * SigmaFactorTable(LayoutRows, ColumnIndex)
-                    Settlement = MathHelper.ComputeLength(PrimaryOffset, SecondaryOffset)
+                    Settlement = MathHelper.Max(PrimaryOffset, SecondaryOffset)
                     BoundTrackBottom = MinBoundBottomAlt
                     BoundTrackTop = Inertia
                 End If

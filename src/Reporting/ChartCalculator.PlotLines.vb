@@ -95,8 +95,8 @@ Partial Friend NotInheritable Class ChartCalculator
                         ' line.
                         x = 0
                     End If
-                    xe = MathHelper.ComputeLength(Parameters.rcenter(Math.Abs(Bars(CurrentIndex).Segment)) + x * i, 0)
-                    lim = MathHelper.ComputeLength(Parameters.rcenter(Math.Abs(Bars(CurrentIndex).Segment)) + x * -i, 0)
+                    xe = MathHelper.Max(Parameters.rcenter(Math.Abs(Bars(CurrentIndex).Segment)) + x * i, 0)
+                    lim = MathHelper.Max(Parameters.rcenter(Math.Abs(Bars(CurrentIndex).Segment)) + x * -i, 0)
                     DensityPlotTypes.AddPlotPoint(CurrentIndex, lim, xe, xn2(j).Groups(1))
                     j = CType(CInt(j) + 1, DensityPlotTypes.PlotLineKind)
                 Next i

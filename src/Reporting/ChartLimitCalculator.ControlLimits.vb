@@ -10,11 +10,11 @@ Namespace Reporting
                     PrevSigma = PrevRangeValue
                     MinCountMean = NormalDistribution.ScaleFactor(Parameters.mincount(Row), MinCountScale)
                     PrevRangeSigma = NormalDistribution.WeightFactor(Parameters.mincount(Row), MinCountWeights)
-                    RangeSigmaEstimate = MathHelper.ComputeLength(PrevSigma, PrevRangeSigma)
+                    RangeSigmaEstimate = MathHelper.Max(PrevSigma, PrevRangeSigma)
                     CenterLine = CenterMatrix(Row, Column)
                     SigmaSpan = ChartSigma * ScaleMatrix(Row, Column)
                     SigmaSpanSecond = MinCountMean * ScaleMatrix(Row, Column)
-                    SigmaLine = MathHelper.ComputeLength(SigmaSpan, SigmaSpanSecond)
+                    SigmaLine = MathHelper.Max(SigmaSpan, SigmaSpanSecond)
                     ' These take the bounds as they stand before this segment widens them, so they
                     ' reflect only the segments already processed.
                     SecondaryCenterAlt = MinLowerRange
@@ -24,12 +24,12 @@ Namespace Reporting
                     F1Center = Parameters.f1mc
                     AdjustedFactor = NormalDistribution.AdjustmentFactor(Parameters.mincount(Row))
                     F1Scale = NormalDistribution.SigmaFactor(Parameters.mincount(Row), AdjustedFactor)
-                    AdjustedMeanRatio = MathHelper.ComputeLength(PreviousCenter, AdjustedFactor)
-                    F1Mean = MathHelper.ComputeLength(F1Center, F1Scale)
+                    AdjustedMeanRatio = MathHelper.Max(PreviousCenter, AdjustedFactor)
+                    F1Mean = MathHelper.Max(F1Center, F1Scale)
                     CenterLine = MeanMatrix(Row, Column)
                     SigmaSpan = F1Center * ScaleMatrix(Row, Column)
                     SigmaSpanSecond = F1Scale * ScaleMatrix(Row, Column)
-                    SigmaLine = MathHelper.ComputeLength(SigmaSpan, SigmaSpanSecond)
+                    SigmaLine = MathHelper.Max(SigmaSpan, SigmaSpanSecond)
                     SecondaryCenterAlt = MinLowerRangeAlt
                     SecondaryRangeAlt = MaxUpperRangeAlt
                 End If

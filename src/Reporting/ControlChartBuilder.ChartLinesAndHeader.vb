@@ -93,8 +93,8 @@ Partial Friend NotInheritable Class ControlChartBuilder
 					Else
 						Divisor = 0
 					End If
-					upperLine = MathHelper.ComputeLength(Parameters.rcenter(Math.Abs(XbarTypes(_chartIndex).Segment)) + Divisor * i, 0)
-					lowerLine = MathHelper.ComputeLength(Parameters.rcenter(Math.Abs(XbarTypes(_chartIndex).Segment)) + Divisor * -i, 0)
+					upperLine = MathHelper.Max(Parameters.rcenter(Math.Abs(XbarTypes(_chartIndex).Segment)) + Divisor * i, 0)
+					lowerLine = MathHelper.Max(Parameters.rcenter(Math.Abs(XbarTypes(_chartIndex).Segment)) + Divisor * -i, 0)
 					DensityPlotTypes.AddPlotPoint(_chartIndex, lowerLine, upperLine, Ydat(lineKind).Groups(1))
 					lineKind = lineKind + 1
 				Next

@@ -15,11 +15,11 @@ Partial Friend NotInheritable Class ControlChartBuilder
                 LowerBase = BaseValue
                 UpperScale = NormalDistribution.MaxTrimDistance(Parameters.mincount(CurrentSubgroup), LowerBoundBuffer)
                 UpperBase = NormalDistribution.MinTrimDistance(Parameters.mincount(CurrentSubgroup), LowerLimitBuffer)
-                SpreadError = MathHelper.ComputeLength(LowerBase, UpperBase)
+                SpreadError = MathHelper.Max(LowerBase, UpperBase)
                 CenterLine = CenterFactors(CurrentSubgroup, ColumnIndex)
                 DeltaLower = D3Factor * Scales(CurrentSubgroup, ColumnIndex)
                 DeltaUpper = UpperScale * Scales(CurrentSubgroup, ColumnIndex)
-                SigmaUpper = MathHelper.ComputeLength(DeltaLower, DeltaUpper)
+                SigmaUpper = MathHelper.Max(DeltaLower, DeltaUpper)
                 ' MinLimit and MaxLimit are taken before this subgroup's limits widen the bounds,
                 ' so they hold the bounds left by earlier subgroups.
                 MinLimit = ChartMin
@@ -29,12 +29,12 @@ Partial Friend NotInheritable Class ControlChartBuilder
                 F1Factor = Parameters.f1mc
                 AdjustedMean = NormalDistribution.StdevFactor(Parameters.mincount(CurrentSubgroup))
                 AdjustedUpperError = NormalDistribution.StdevErrorFactor(Parameters.mincount(CurrentSubgroup), AdjustedMean)
-                MeanError = MathHelper.ComputeLength(PreviousMean, AdjustedMean)
-                UpperMeanError = MathHelper.ComputeLength(F1Factor, AdjustedUpperError)
+                MeanError = MathHelper.Max(PreviousMean, AdjustedMean)
+                UpperMeanError = MathHelper.Max(F1Factor, AdjustedUpperError)
                 CenterLine = BottomValues(CurrentSubgroup, ColumnIndex)
                 DeltaLower = F1Factor * Scales(CurrentSubgroup, ColumnIndex)
                 DeltaUpper = AdjustedUpperError * Scales(CurrentSubgroup, ColumnIndex)
-                SigmaUpper = MathHelper.ComputeLength(DeltaLower, DeltaUpper)
+                SigmaUpper = MathHelper.Max(DeltaLower, DeltaUpper)
                 MinLimit = RangeMin
                 MaxLimit = RangeMax
             End If

@@ -17,11 +17,11 @@ Partial Friend NotInheritable Class ControlChartBuilder2
                 Alpha = Beta
                 Sigma = NormalDistribution.RangeDeviation(_chartParams.mincount(Phase), YValues)
                 Gamma = NormalDistribution.RangeMeanFactor(_chartParams.mincount(Phase), XValues)
-                Delta = MathHelper.ComputeLength(Alpha, Gamma)
+                Delta = MathHelper.Max(Alpha, Gamma)
                 Stress = GridA(Phase, _columnIndex)
                 Torque = Epsilon * GridG(Phase, _columnIndex)
                 Weight = Sigma * GridG(Phase, _columnIndex)
-                Force = MathHelper.ComputeLength(Torque, Weight)
+                Force = MathHelper.Max(Torque, Weight)
                 ' Reach and Extent take the scale bounds as they stood before this row can widen
                 ' them.
                 Reach = Shift
@@ -31,12 +31,12 @@ Partial Friend NotInheritable Class ControlChartBuilder2
                 Velocity = _chartParams.f1mc
                 Inertia = NormalDistribution.SigmaFactor(_chartParams.mincount(Phase))
                 Mass = NormalDistribution.SigmaDeviation(_chartParams.mincount(Phase), Inertia)
-                Moment = MathHelper.ComputeLength(Thickness, Inertia)
-                Density = MathHelper.ComputeLength(Velocity, Mass)
+                Moment = MathHelper.Max(Thickness, Inertia)
+                Density = MathHelper.Max(Velocity, Mass)
                 Stress = GridD(Phase, _columnIndex)
                 Torque = Velocity * GridG(Phase, _columnIndex)
                 Weight = Mass * GridG(Phase, _columnIndex)
-                Force = MathHelper.ComputeLength(Torque, Weight)
+                Force = MathHelper.Max(Torque, Weight)
                 Reach = Abscissa
                 Extent = Ordinate
             End If

@@ -83,8 +83,8 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 						Else
 							d = 0.0
 						End If
-						hi = MathHelper.ComputeLength(_chartParams.rcenter(.Segment) + d * k, 0.0)
-						lo = MathHelper.ComputeLength(_chartParams.rcenter(.Segment) + d * (-k), 0.0)
+						hi = MathHelper.Max(_chartParams.rcenter(.Segment) + d * k, 0.0)
+						lo = MathHelper.Max(_chartParams.rcenter(.Segment) + d * (-k), 0.0)
 						PlotDrawing.AddPlotPoint(TrialCount, lo, hi, jl(lk).Groups(1))
 						lk += 1
 					Next k

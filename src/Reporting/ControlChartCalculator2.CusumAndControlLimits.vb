@@ -69,8 +69,8 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                             ' centre, e.g. xbar 10.6, centre 10, sigma 0.2 gives 3. The XSigma > 0
                             ' test on the segment guards this division.
                             _blockArea = (_xbarPoints(_currentIndex).xbar - _chartParams.XCenter(_currentSubgroup)) / _chartParams.XSigma(_currentSubgroup)
-                            _scatterTop = MathHelper.ComputeLength(0, _blockArea - _chartParams.CuSumK + _scatterTop) 'cusum for bar
-                            _lowerCusumSum = MathHelper.ComputeLength(0, -_blockArea - _chartParams.CuSumK + _lowerCusumSum) 'cusum for bar
+                            _scatterTop = MathHelper.Max(0, _blockArea - _chartParams.CuSumK + _scatterTop) 'cusum for bar
+                            _lowerCusumSum = MathHelper.Max(0, -_blockArea - _chartParams.CuSumK + _lowerCusumSum) 'cusum for bar
                             ' Both sums are stored before the restart test below, so a plotted
                             ' point can exceed H and only the next point sees the reset. Lower is
                             ' stored negated so it plots below zero.

@@ -45,11 +45,11 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                 _gammaFactor = _baselineEstimate
                 _pointY = NormalDistribution.LookupFactor(_chartParams.mincount(_currentSubgroup), _loadVector)
                 _alphaFactor = NormalDistribution.LookupSpread(_chartParams.mincount(_currentSubgroup), _lowerBoundBuffer)
-                _combinedEstimate = MathHelper.ComputeLength(_gammaFactor, _alphaFactor)
+                _combinedEstimate = MathHelper.Max(_gammaFactor, _alphaFactor)
                 _centerValue = _centerMatrix(_currentSubgroup, _chartKind)
                 _frequencyMax = _d3Value * _auxiliaryValues(_currentSubgroup, _chartKind)
                 _secondaryDelta = _pointY * _auxiliaryValues(_currentSubgroup, _chartKind)
-                _frequencyMin = MathHelper.ComputeLength(_frequencyMax, _secondaryDelta)
+                _frequencyMin = MathHelper.Max(_frequencyMax, _secondaryDelta)
                 ' These capture the running extremes before this subgroup's limits are folded in,
                 ' so they reflect earlier subgroups only.
                 _blockSpacing = _minLower
@@ -59,12 +59,12 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                 _dampingScale = _chartParams.f1mc
                 _shearLoad = NormalDistribution.UnbiasingConstant(_chartParams.mincount(_currentSubgroup))
                 _sampleSigma = NormalDistribution.AdjustedConstant(_chartParams.mincount(_currentSubgroup), _shearLoad)
-                _countScale = MathHelper.ComputeLength(_momentY, _shearLoad)
-                _combinedUpperSigma = MathHelper.ComputeLength(_dampingScale, _sampleSigma)
+                _countScale = MathHelper.Max(_momentY, _shearLoad)
+                _combinedUpperSigma = MathHelper.Max(_dampingScale, _sampleSigma)
                 _centerValue = _altCenterMatrix(_currentSubgroup, _chartKind)
                 _frequencyMax = _dampingScale * _auxiliaryValues(_currentSubgroup, _chartKind)
                 _secondaryDelta = _sampleSigma * _auxiliaryValues(_currentSubgroup, _chartKind)
-                _frequencyMin = MathHelper.ComputeLength(_frequencyMax, _secondaryDelta)
+                _frequencyMin = MathHelper.Max(_frequencyMax, _secondaryDelta)
                 ' _gridMax holds the lowest lower limit and _gridMin the highest upper one. So
                 ' _blockSpacing again gets the low value and _blockOffset the high one, as in the
                 ' other branch.

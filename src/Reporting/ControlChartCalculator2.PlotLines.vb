@@ -74,8 +74,8 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                     Else
                         sigmaStep = 0
                     End If
-                    upperLine = MathHelper.ComputeLength(_chartParams.rcenter(Math.Abs(_xbarPoints(_currentIndex).Segment)) + sigmaStep * k, 0)
-                    lowerLine = MathHelper.ComputeLength(_chartParams.rcenter(Math.Abs(_xbarPoints(_currentIndex).Segment)) + sigmaStep * -k, 0)
+                    upperLine = MathHelper.Max(_chartParams.rcenter(Math.Abs(_xbarPoints(_currentIndex).Segment)) + sigmaStep * k, 0)
+                    lowerLine = MathHelper.Max(_chartParams.rcenter(Math.Abs(_xbarPoints(_currentIndex).Segment)) + sigmaStep * -k, 0)
                     ' QCPlotData is indexed by the numeric value of lineKind, which restarts at
                     ' Start for every point, so each point appends to the same three series. Start
                     ' plus 2 must stay within 0 to 9.

@@ -15,7 +15,7 @@ Module DecisionRules
          ltta.CI.Upper = ltta.CI.Value + ltta.Z * se
          ltta.PValue1 = 1.0 - NormalDistribution.NormalCdf(t1)
          ltta.PValue2 = 1.0 - NormalDistribution.NormalCdf(t2)
-         ltta.PValue = MathHelper.ComputeLength(ltta.PValue1, ltta.PValue2)
+         ltta.PValue = MathHelper.Max(ltta.PValue1, ltta.PValue2)
 
          If ltta.PValue < alpha Then
             ' On rejection the text is leftCh followed by UpBound, converted by the current
@@ -52,7 +52,7 @@ Module DecisionRules
 
          ltta.PValue1 = 1.0 - NormalDistribution.NormalCdf(t1)
          ltta.PValue2 = 1.0 - NormalDistribution.NormalCdf(t2)
-         ltta.PValue = MathHelper.ComputeLength(ltta.PValue1, ltta.PValue2)
+         ltta.PValue = MathHelper.Max(ltta.PValue1, ltta.PValue2)
 
          If ltta.PValue < alpha Then
             ltta.Decision = StringTable.GetString(796544)

@@ -52,7 +52,7 @@ Namespace Reporting
                     Y_Data(1).InternalType = FENBEFEN.Enums._InternalType.Numeric
                     Y_Data(1).DataType = Regression.YVars(1).Var.DataType
                     YVarText = ColumnWriter.FormatFactor(Regression.YVars(1), ValueIndex, 0)
-                    I_Int = MathHelper.IncrementCtr(I_Int, Y_Data(1).VarNo)
+                    I_Int = MathHelper.Max(I_Int, Y_Data(1).VarNo)
                 Case Reporting.Regression.InputKind.Rows ' Rows Option
                     YVarText = ""
                     For J_Int = 1 To Regression.NumYVars
@@ -63,7 +63,7 @@ Namespace Reporting
                         If J_Int < Regression.NumYVars Then
                             YVarText = YVarText & StringTable.GetString(37148)
                         End If
-                        I_Int = MathHelper.IncrementCtr(I_Int, Y_Data(J_Int).VarNo)
+                        I_Int = MathHelper.Max(I_Int, Y_Data(J_Int).VarNo)
                     Next J_Int
             End Select
 
@@ -73,7 +73,7 @@ Namespace Reporting
                     X_Data(1).InternalType = FENBEFEN.Enums._InternalType.Numeric
                     X_Data(1).DataType = Regression.XVars(1).Var.DataType
                     XVarText = ColumnWriter.FormatFactor(Regression.XVars(1), ValueIndex, 0)
-                    I_Int = MathHelper.IncrementCtr(I_Int, X_Data(1).VarNo)
+                    I_Int = MathHelper.Max(I_Int, X_Data(1).VarNo)
                 Case Reporting.Regression.InputKind.Rows ' Rows Option
                     XVarText = ""
                     For J_Int = 1 To Regression.NumXVars
@@ -84,7 +84,7 @@ Namespace Reporting
                         If J_Int < Regression.NumXVars Then
                             XVarText = XVarText & StringTable.GetString(37148)
                         End If
-                        I_Int = MathHelper.IncrementCtr(I_Int, X_Data(J_Int).VarNo)
+                        I_Int = MathHelper.Max(I_Int, X_Data(J_Int).VarNo)
                     Next J_Int
             End Select
             If Regression.NumGroupingVars = 1 Then
@@ -92,7 +92,7 @@ Namespace Reporting
                 Group_Data(1).InternalType = FENBEFEN.Enums._InternalType.TextOrNumeric
                 Group_Data(1).DataType = Regression.GroupingVars(1).Var.DataType
                 GroupVarText = ColumnWriter.FormatFactor(Regression.GroupingVars(1), ValueIndex, 0)
-                I_Int = MathHelper.IncrementCtr(I_Int, Group_Data(1).VarNo)
+                I_Int = MathHelper.Max(I_Int, Group_Data(1).VarNo)
             End If
             ' y, X and G are indexed by VarNo, so they are sized from the counter built up from
             ' every VarNo above.

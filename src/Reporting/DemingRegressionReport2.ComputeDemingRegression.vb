@@ -553,10 +553,10 @@ Partial Friend NotInheritable Class DemingRegressionReport2
 								' The lower limit rank is about (NIntervals - dz)/2, and the upper
 								' rank mirrors it as NIntervals - ma + 1, capped at NIntervals.
 								' For example, 45 slopes with ma = 12 give ka = 34.
-								ma = MathHelper.ComputeLength(MathHelper.ToInt((NIntervals - dz) / 2), 1)
+								ma = MathHelper.Max(MathHelper.ToInt((NIntervals - dz) / 2), 1)
 								ka = CInt(MathHelper.Min((NIntervals - ma) + 1, NIntervals))
 
-								.BetaLCL(1) = ColSlope(MathHelper.ComputeLength(ma + Row, 1))
+								.BetaLCL(1) = ColSlope(MathHelper.Max(ma + Row, 1))
 								.BetaUCL(1) = ColSlope(CInt(MathHelper.Min(ka + Row, NIntervals)))
 
 								If .Tau < 0 Then

@@ -474,11 +474,11 @@ Namespace Reporting
                         UAlpha *= Math.Sqrt(.N * (.N - 1) * (2 * .N + 5) / 18)
                         ' The lower rank is half of (k minus that width). For example, k = 45
                         ' gives (45 - 21.9) / 2, about 11.5.
-                        LowerIndex = MathHelper.ComputeLength(MathHelper.TruncateValue((t1 - UAlpha) / 2), 1)
+                        LowerIndex = MathHelper.Max(MathHelper.TruncateValue((t1 - UAlpha) / 2), 1)
                         ' The upper rank mirrors the lower one from the top, capped at k.
                         UpperIndex = CInt(MathHelper.MinDouble(t1 - LowerIndex + 1, t1))
                         ' Both ranks get the same iCnt offset as the median.
-                        .BetaLCL(1) = Slopes(MathHelper.ComputeLength(LowerIndex + iCnt, 1))
+                        .BetaLCL(1) = Slopes(MathHelper.Max(LowerIndex + iCnt, 1))
                         .BetaUCL(1) = Slopes(CInt(MathHelper.MinDouble(UpperIndex + iCnt, t1)))
 
                         ReDim Resid(.N)

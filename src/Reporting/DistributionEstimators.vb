@@ -303,10 +303,10 @@ Module DistributionEstimators
             End If
         Next
         locationNumerator *= input.SampleSize
-        locationDenominator *= MathHelper.ComputeLength(1, locationDenominator - 1)
+        locationDenominator *= MathHelper.Max(1, locationDenominator - 1)
         locationSpread = input.LocationTuning * scale * Math.Sqrt(locationNumerator / locationDenominator)
         scaleNumerator *= input.SampleSize
-        scaleDenominator *= MathHelper.ComputeLength(1, scaleDenominator - 1)
+        scaleDenominator *= MathHelper.Max(1, scaleDenominator - 1)
         scaleSpread = input.ScaleTuning * scale * Math.Sqrt(scaleNumerator / scaleDenominator)
         pass = 0
         pass = pass + 1
@@ -373,7 +373,7 @@ Module DistributionEstimators
                 finalDenominator += oneMinus * (1 - 5 * uSquared)
             End If
         Next
-        finalDenominator *= MathHelper.ComputeLength(1, finalDenominator - 1)
+        finalDenominator *= MathHelper.Max(1, finalDenominator - 1)
         finalSpread = input.LocationTuning * locationSpread * Math.Sqrt(finalNumerator / finalDenominator)
         ' The spreads combine in quadrature: 3 and 4 give 5.
         variance = finalSpread * finalSpread + scaleSpread * scaleSpread

@@ -191,7 +191,7 @@ Partial Friend NotInheritable Class ImportForm
                 _lineCount += 1
             Loop
 
-            Me.LoadedRows = MathHelper.FirstN(_lineCount, DefaultPreviewRows)
+            Me.LoadedRows = MathHelper.Min(_lineCount, DefaultPreviewRows)
 
             ' Lines are joined with the same separator used for padding, with none after the last
             ' line.

@@ -185,13 +185,13 @@ Module MathHelper
     End Function
 
     ''' <summary>The larger of two values.</summary>
-    Function ComputeLength(ByVal first As Double, ByVal second As Double) As Double
+    Function Max(ByVal first As Double, ByVal second As Double) As Double
         Return If(first > second, first, second)
     End Function
 
     ''' <summary>The largest of three values.</summary>
-    Function ComputeLength(ByVal first As Double, ByVal second As Double, ByVal third As Double) As Double
-        Return ComputeLength(ComputeLength(first, second), third)
+    Function Max(ByVal first As Double, ByVal second As Double, ByVal third As Double) As Double
+        Return Max(Max(first, second), third)
     End Function
 
     Function MinValue(ByVal first As Double, ByVal second As Double) As Double
@@ -218,20 +218,8 @@ Module MathHelper
         Return Min(first, second)
     End Function
 
-    Function MinMax(ByVal first As Double, ByVal second As Double) As Double
-        Return Min(first, second)
-    End Function
-
     Function MinInt(ByVal first As Integer, ByVal second As Integer) As Integer
         Return If(first < second, first, second)
-    End Function
-
-    Function FirstN(ByVal first As Double, ByVal second As Double) As Double
-        Return Min(first, second)
-    End Function
-
-    Function GetOneT(ByVal first As Double, ByVal second As Double) As Double
-        Return Min(first, second)
     End Function
 
     Function LowerOf(ByVal first As Double, ByVal second As Double) As Double
@@ -242,48 +230,12 @@ Module MathHelper
         Return Min(first, second)
     End Function
 
-    Function SS(ByVal first As Double, ByVal second As Double) As Double
-        Return Min(first, second)
-    End Function
-
-    Function Fraction(ByVal first As Double, ByVal second As Double) As Double
-        Return Min(first, second)
-    End Function
-
-    Function IncCounter(ByVal first As Double, ByVal second As Double) As Double
-        Return Min(first, second)
-    End Function
-
-    Function Max(ByVal first As Double, ByVal second As Double) As Double
-        Return ComputeLength(first, second)
-    End Function
-
     Function MaxOf(ByVal first As Double, ByVal second As Double) As Double
-        Return ComputeLength(first, second)
+        Return Max(first, second)
     End Function
 
     Function MaxInteger(ByVal first As Integer, ByVal second As Integer) As Integer
         Return If(first > second, first, second)
-    End Function
-
-    Function IncrementCtr(ByVal first As Double, ByVal second As Double) As Double
-        Return ComputeLength(first, second)
-    End Function
-
-    Function FCNV(ByVal first As Double, ByVal second As Double) As Double
-        Return ComputeLength(first, second)
-    End Function
-
-    Function SetFormat(ByVal first As Double, ByVal second As Double) As Double
-        Return ComputeLength(first, second)
-    End Function
-
-    Function BoundValue(ByVal first As Double, ByVal second As Double) As Double
-        Return ComputeLength(first, second)
-    End Function
-
-    Function GetPageCount(ByVal first As Double, ByVal second As Double) As Double
-        Return ComputeLength(first, second)
     End Function
 
     ''' <summary>Widens the running range lowest..highest to take in value; a missing value is skipped.</summary>

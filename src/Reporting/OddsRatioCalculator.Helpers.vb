@@ -65,7 +65,7 @@ Partial Module OddsRatioCalculator
         Else
             test.PValue2 = -1.7E+308
         End If
-        test.PValue = MathHelper.ComputeLength(test.PValue1, test.PValue2)
+        test.PValue = MathHelper.Max(test.PValue1, test.PValue2)
 
         ' Decision requires both confidence limits inside [LowBound, UpBound]. Decision1 checks
         ' only the lower limit and Decision2 only the upper. A missing limit gives string 165885.
@@ -75,7 +75,7 @@ Partial Module OddsRatioCalculator
             Else
                 test.Decision = StringTable.GetString(199621)
             End If
-            test.MinBound = MathHelper.ComputeLength(Math.Abs(test.CI.Lower), Math.Abs(test.CI.Upper))
+            test.MinBound = MathHelper.Max(Math.Abs(test.CI.Lower), Math.Abs(test.CI.Upper))
         Else
             test.Decision = StringTable.GetString(165885)
             test.MinBound = -1.7E+308

@@ -114,13 +114,13 @@ L_87:
             ' that end whose tail exceeds Alpha.
             If (ccount = 0) Then
                 XStart = MathHelper.Min(XHi, XLo)
-                XEnd = MathHelper.ComputeLength(XHi, XLo)
+                XEnd = MathHelper.Max(XHi, XLo)
                 ' NumBins - 1 gaps put the first and last nodes on the two endpoints, so NumBins
                 ' must be at least 2. A bracket of 0 to 1000 with 11 bins gives a step of 100.
                 Step_Sz = Math.Abs(XEnd - XStart) / (P2.NumBins - 1.0#)
             Else
                 XEnd = MathHelper.Min(XHi, XLo)
-                XStart = MathHelper.ComputeLength(XHi, XLo)
+                XStart = MathHelper.Max(XHi, XLo)
                 Step_Sz = -Math.Abs(XEnd - XStart) / (P2.NumBins - 1.0#)
             End If
             Cnt = 0
@@ -294,7 +294,7 @@ L_87:
         tol = 0.00000000001
         bx = (A + B) / 2.0
         ax = MathHelper.Min(A, B)
-        cx = MathHelper.ComputeLength(A, B)
+        cx = MathHelper.Max(A, B)
         v = bx
         w = v
         Vx = v
@@ -413,7 +413,7 @@ L_2:
         Dim YHi As Double
 
         YLo = MathHelper.Min(A, B)
-        YHi = MathHelper.ComputeLength(A, B)
+        YHi = MathHelper.Max(A, B)
         Range = YHi - YLo
         If (Range > 1.0#) Then
             NSteps = 15
@@ -722,7 +722,7 @@ L_2:
         tol = 0.0000000000001
         bx = (X0 + X1) / 2.0
         ax = MathHelper.Min(X0, X1)
-        cx = MathHelper.ComputeLength(X0, X1)
+        cx = MathHelper.Max(X0, X1)
         v = bx
         w = v
         Vx = v

@@ -299,14 +299,14 @@ Partial Module OddsRatioCalculator
             TestAlpha = 1.0E-10
             For i = 1 To obj.NumSteps
                 If (iband = 0) Then
-                    x0 = MathHelper.GetOneT(ci, testS)
-                    x1 = MathHelper.ComputeLength(ci, testS)
+                    x0 = MathHelper.Min(ci, testS)
+                    x1 = MathHelper.Max(ci, testS)
                     ' NumBins points are spread evenly across the range, ends included, so NumBins
                     ' must be above 1. The upper band walks the range in the opposite direction.
                     tstep = Math.Abs(x1 - x0) / (obj.NumBins - 1.0#)
                 Else
-                    x1 = MathHelper.GetOneT(ci, testS)
-                    x0 = MathHelper.ComputeLength(ci, testS)
+                    x1 = MathHelper.Min(ci, testS)
+                    x0 = MathHelper.Max(ci, testS)
                     tstep = -Math.Abs(x1 - x0) / (obj.NumBins - 1.0#)
                 End If
                 ix = 0
@@ -322,8 +322,8 @@ Partial Module OddsRatioCalculator
                     ' Processes UI messages every 20 bins to keep the form responsive during long
                     ' sweeps.
                     If (ix Mod 20 = 0) Then ProgressReporter.DoEvents()
-                    cu = MathHelper.ComputeLength(0.0#, -cft)
-                    cl = MathHelper.GetOneT(1.0#, 1.0# - cft)
+                    cu = MathHelper.Max(0.0#, -cft)
+                    cl = MathHelper.Min(1.0#, 1.0# - cft)
                     Select Case iband
                         Case 0
                             cu2 = cu

@@ -194,8 +194,8 @@ Partial Friend NotInheritable Class PlotBuilder
         End With
         rowSizes(_analysisInput.Start) = CInt(_forestRows(_analysisInput.Start).Deviation)
 
-        plotParms.NumGrp1s = MathHelper.ComputeLength(_scatterMaker.NumGroups, 1)
-        plotParms.NumGrp2s = MathHelper.ComputeLength(1, 1)
+        plotParms.NumGrp1s = MathHelper.Max(_scatterMaker.NumGroups, 1)
+        plotParms.NumGrp2s = MathHelper.Max(1, 1)
         plotParms.NumGroups = plotParms.NumGrp1s
         ReDim plotParms.GroupName(plotParms.NumGroups)
         For _svCursor = 1 To plotParms.NumGroups

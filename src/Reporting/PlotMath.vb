@@ -295,7 +295,7 @@ Module PlotMath
             depth += If(axis.Slot < 2, axis.Ref.LabWidth, axis.Ref.LabHeight)
             depth += axis.Ref.Label.MarginAbove(layout) + axis.Ref.Label.MarginBelow(layout)
         End If
-        depth += MathHelper.ComputeLength(RangeChecker.LengthRule(axis.TickMajor), RangeChecker.LengthRule(axis.TickMinor), axis.DataTickLength)
+        depth += MathHelper.Max(RangeChecker.LengthRule(axis.TickMajor), RangeChecker.LengthRule(axis.TickMinor), axis.DataTickLength)
         If axis.Line.Active <> 0 AndAlso axis.Line.Group IsNot Nothing Then depth += axis.Line.Group(0).Style.Width / 2
         Return CInt(depth)
     End Function

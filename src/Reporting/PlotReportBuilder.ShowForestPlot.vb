@@ -177,8 +177,8 @@ Partial Friend NotInheritable Class PlotReportBuilder
 		End With
 		errorKey(_dataSet.Start) = CInt(_forestRows(_dataSet.Start).Deviation)
 
-		spInParms.NumGrp1s = MathHelper.ComputeLength(_forestBuilder.NumGroups, 1)
-		spInParms.NumGrp2s = MathHelper.ComputeLength(1, 1)
+		spInParms.NumGrp1s = MathHelper.Max(_forestBuilder.NumGroups, 1)
+		spInParms.NumGrp2s = MathHelper.Max(1, 1)
 		spInParms.NumGroups = spInParms.NumGrp1s
 
 		ReDim spInParms.GroupName(spInParms.NumGroups)

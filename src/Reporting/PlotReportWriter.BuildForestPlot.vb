@@ -188,8 +188,8 @@ Namespace Reporting
 
 
             'Set up the Grouping structure
-            _InParms.NumGrp1s = MathHelper.ComputeLength(_scatterMaker.NumGroups, 1)
-            _InParms.NumGrp2s = MathHelper.ComputeLength(1, 1)
+            _InParms.NumGrp1s = MathHelper.Max(_scatterMaker.NumGroups, 1)
+            _InParms.NumGrp2s = MathHelper.Max(1, 1)
             _InParms.NumGroups = _InParms.NumGrp1s
             ReDim _InParms.GroupName(_InParms.NumGroups)
             ' GroupName and Grp1Name both read _groupLabels up to NumGroups, so that array must be

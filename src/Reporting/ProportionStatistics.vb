@@ -248,7 +248,7 @@ Namespace Reporting
             'stepE = the distance moved on the second to last step
             midPoint = (lowLimit + highLimit) / 2
             lowerEnd = MathHelper.LowerOf(lowLimit, highLimit)
-            upperEnd = MathHelper.ComputeLength(lowLimit, highLimit)
+            upperEnd = MathHelper.Max(lowLimit, highLimit)
             vPt = midPoint
             wPt = vPt
             xPt = vPt
@@ -378,7 +378,7 @@ StepStage:
 
             Dim range As Double, k As Integer, stepSize As Double, points As Integer, xTry As Double, upper As Double
             Dim lower As Double = MathHelper.LowerOf(lowLimit, highLimit)
-            upper = MathHelper.ComputeLength(lowLimit, highLimit)
+            upper = MathHelper.Max(lowLimit, highLimit)
             range = upper - lower
             ' Wider brackets get more points. Range 0.8 gives 10 points 0.0889 apart, and range
             ' 0.4 gives 5 points 0.1 apart.

@@ -5,10 +5,10 @@ Partial Friend NotInheritable Class ReportBuilder11
         Dim Title$ = StringTable.GetString(1165711)
         Dim Lab1$
         NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(1165778))
-        _rowStep = MathHelper.ComputeLength(6, _regressionResult.BT.NAlphas)
+        _rowStep = MathHelper.Max(6, _regressionResult.BT.NAlphas)
         ' The width grows with the columns shown: with _rowStep 2, an intercept and one missing Y,
-        ' 4 + 2 * (3 + 1 + 1) = 14 is passed to SetFormat.
-        ReportSettings.PageLayout.OutputWidth = MathHelper.SetFormat(22, 4 + _rowStep * (3 + (1 - _regressionResult.Mdl.NoInt) + _regressionResult.NumRows.YMissing))
+        ' 4 + 2 * (3 + 1 + 1) = 14 is passed to Max.
+        ReportSettings.PageLayout.OutputWidth = MathHelper.Max(22, 4 + _rowStep * (3 + (1 - _regressionResult.Mdl.NoInt) + _regressionResult.NumRows.YMissing))
         Dim TW1% = 213, TW2% = 213
         Call ReportPrinter.AddSectionEntry(TW1, TW2, _sectionIndex, _sections)
         _header.FirstSectionTitle = 1

@@ -101,7 +101,7 @@ Partial Friend NotInheritable Class ReportBuilder11
     If _regressionResult.FmtV(6) = 0 Or _regressionResult.FmtV(2) = 0 Then
       Width = 0
     Else
-      Width = MathHelper.ComputeLength(_regressionResult.FmtV(2), _regressionResult.FmtV(6))
+      Width = MathHelper.Max(_regressionResult.FmtV(2), _regressionResult.FmtV(6))
     End If
 
     Dim Hts(8) As Integer

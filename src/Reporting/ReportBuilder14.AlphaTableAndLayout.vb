@@ -11,9 +11,9 @@ Partial Friend NotInheritable Class ReportBuilder14
         T = StringTable.GetString(1165711)
         With _panel : NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(1165778))
         End With
-        RowsPerPage = MathHelper.ComputeLength(6, _model.BT.NAlphas)
-        ' With NoInt 0 and YMissing 2 this is 4 + RowsPerPage * 6 before FCNV is applied.
-        ReportSettings.PageLayout.OutputWidth = MathHelper.FCNV(22, 4 + RowsPerPage * (3 + (1 - _model.Mdl.NoInt) + _model.NumRows.YMissing))
+        RowsPerPage = MathHelper.Max(6, _model.BT.NAlphas)
+        ' With NoInt 0 and YMissing 2 this is 4 + RowsPerPage * 6 before Max is applied.
+        ReportSettings.PageLayout.OutputWidth = MathHelper.Max(22, 4 + RowsPerPage * (3 + (1 - _model.Mdl.NoInt) + _model.NumRows.YMissing))
         ReportPrinter.AddSectionEntry(213, 213, _sectionIndex, _sectionLists)
         _document.FirstSectionTitle = 1
         _linesOnPage = 0

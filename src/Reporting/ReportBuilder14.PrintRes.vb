@@ -103,11 +103,11 @@ Partial Friend NotInheritable Class ReportBuilder14
             ReportSettings.PageLayout.OutputWidth = 9
             _document.FirstSectionTitle = 1
 
-            ' If either format value is zero, the width is 0 and ComputeLength is not called.
+            ' If either format value is zero, the width is 0 and Max is not called.
             If _model.FmtV(6) = 0 Or _model.FmtV(2) = 0 Then
                 columnWidth = 0
             Else
-                columnWidth = MathHelper.ComputeLength(_model.FmtV(2), _model.FmtV(6))
+                columnWidth = MathHelper.Max(_model.FmtV(2), _model.FmtV(6))
             End If
 
             formats = New Integer() {0, _model.FmtV(0), columnWidth, columnWidth, _model.FmtV(0), _model.FmtV(0), _model.FmtV(0), _model.FmtV(0), _model.FmtV(0)}

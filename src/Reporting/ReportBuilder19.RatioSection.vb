@@ -251,8 +251,8 @@ Namespace Reporting
                 ' The combined row is written only when both one-sided p-values exist. Its
                 ' z-statistic cell is always left empty.
                 If Not (_gammaValue = -1.7E+308) And Not (_rhoValue = -1.7E+308) Then
-                    _rowValues(7) = ValueFormatter.FormatValue(MathHelper.ComputeLength(_gammaValue, _rhoValue), _formatStrings(5))
-                    If MathHelper.ComputeLength(_gammaValue, _rhoValue) < _analysisData.Alpha Then
+                    _rowValues(7) = ValueFormatter.FormatValue(MathHelper.Max(_gammaValue, _rhoValue), _formatStrings(5))
+                    If MathHelper.Max(_gammaValue, _rhoValue) < _analysisData.Alpha Then
                         _rowValues(8) = StringTable.GetString(199614)
                     Else
                         _rowValues(8) = StringTable.GetString(199621)

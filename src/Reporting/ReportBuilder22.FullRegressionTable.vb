@@ -85,7 +85,7 @@ Namespace Reporting
 				If Results.FmtV(6) = 0 Or Results.FmtV(2) = 0 Then
 					vf2 = 0
 				Else
-					vf2 = MathHelper.ComputeLength(Results.FmtV(2), Results.FmtV(6))
+					vf2 = MathHelper.Max(Results.FmtV(2), Results.FmtV(6))
 				End If
 				fm = New Integer() {0, Results.FmtV(0), vf2, vf2, Results.FmtV(0), Results.FmtV(0), Results.FmtV(0), Results.FmtV(0), Results.FmtV(0)}
 				Pct = New Double() {0.0#, 0.5#, 2.8#, 1.1#, 0.7#, 0.7#, 0.7#, 0.7#, 1.0#}

@@ -18,12 +18,12 @@ Partial Friend NotInheritable Class ReportBuilder22
         End With
 
         'Initialize the variables
-        RowSpacing = MathHelper.ComputeLength(6, Results.BT.NAlphas)
+        RowSpacing = MathHelper.Max(6, Results.BT.NAlphas)
 
         ' Width grows by one RowSpacing per printed group. The (1 - NoInt) term adds one when the
         ' intercept row is printed. For example, RowSpacing 6, NoInt 0 and YMissing 2 give 4 + 6 *
         ' 6 = 40.
-        ReportSettings.PageLayout.OutputWidth = MathHelper.BoundValue(22, 4 + RowSpacing _
+        ReportSettings.PageLayout.OutputWidth = MathHelper.Max(22, 4 + RowSpacing _
                 * (3 + (1 - Results.Mdl.NoInt) + Results.NumRows.YMissing))
         ReportPrinter.AddSectionEntry(213, 213, _sectionCount, _sections)
         _document.FirstSectionTitle = 1

@@ -116,7 +116,7 @@ Namespace Reporting
             If _modelResults.FmtV(6) = 0 Or _modelResults.FmtV(2) = 0 Then
                 Col3Width = 0
             Else
-                Col3Width = MathHelper.ComputeLength(_modelResults.FmtV(2), _modelResults.FmtV(6))
+                Col3Width = MathHelper.Max(_modelResults.FmtV(2), _modelResults.FmtV(6))
             End If
 
             Dim XP1(8) As Integer

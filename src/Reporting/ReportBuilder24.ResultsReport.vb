@@ -13,7 +13,7 @@ Partial Friend NotInheritable Class ReportBuilder24
             NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(1165778))
         End With
 
-        _rowsPerPage = MathHelper.ComputeLength(6, _modelResults.BT.NAlphas)
+        _rowsPerPage = MathHelper.Max(6, _modelResults.BT.NAlphas)
         ' Each row on the page adds 3 columns, 1 more when an intercept is fitted, and one per
         ' missing response. With 2 rows, an intercept and no missing responses, that gives 4 + 2*4
         ' = 12, which is then passed to MaxOf with 22.

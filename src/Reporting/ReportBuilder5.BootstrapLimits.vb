@@ -19,7 +19,7 @@ Private Sub PrintResultsReport()
     NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(1165778))
 
     ' _itemCount is the number of lines one entry takes and drives every page-fit check below.
-    _itemCount = MathHelper.ComputeLength(6, _model.BT.NAlphas)
+    _itemCount = MathHelper.Max(6, _model.BT.NAlphas)
     ' For example, with _itemCount 2, an intercept (NoInt 0) and one missing response, 4 +
     ' 2*(3+1+1) = 14, so the width floor of 22 applies.
     ReportSettings.PageLayout.OutputWidth = MathHelper.MaxOf(22, 4 + _itemCount * (3 + (1 - _model.Mdl.NoInt) + _model.NumRows.YMissing))

@@ -82,7 +82,7 @@ Partial Friend NotInheritable Class ReportBuilder5
         Dim PressRSQ As Integer
         ' If either width is zero, the PRESS R² columns get zero width instead of a computed
         ' length.
-        If _model.FmtV(6) = 0 Or _model.FmtV(2) = 0 Then PressRSQ = 0 Else PressRSQ = MathHelper.ComputeLength(_model.FmtV(2), _model.FmtV(6))
+        If _model.FmtV(6) = 0 Or _model.FmtV(2) = 0 Then PressRSQ = 0 Else PressRSQ = MathHelper.Max(_model.FmtV(2), _model.FmtV(6))
         Dim DefaultTabWidth() As Integer = {0, _model.FmtV(0), PressRSQ, PressRSQ, _model.FmtV(0), _model.FmtV(0), _model.FmtV(0), _model.FmtV(0), _model.FmtV(0)}
         Dim DefaultIndStart() As Double = {0.0, 0.5, 2.8, 1.1, 0.7, 0.7, 0.7, 0.7, 1.0}
 		ReportPrinter.BuildRulerFromSpacing(R0, _sectionNumber, DefaultIndStart, DefaultTabWidth)

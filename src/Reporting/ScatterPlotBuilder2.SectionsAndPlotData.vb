@@ -83,7 +83,7 @@ Namespace Reporting
             Counter = 138
             PendingCount = 139
             Iterations = CInt(Plots(108).Items(0))
-            Iterations = MathHelper.ComputeLength(2, Iterations)
+            Iterations = MathHelper.Max(2, Iterations)
 
             Dim spParms As ScatterPlots.SpInParmsType
             spParms.Formtype = FENBEFEN.Enums._FormType.ScatPlotFrm1

@@ -15,7 +15,7 @@ Partial Friend NotInheritable Class SpectrumReport
 				FlagK + RoundedH * _groupCount
 		ReDim _lowValues(_cellIndex)
 		ReDim _denominatorCoefficients(_historyLength)
-		Dim lagCount As Integer = MathHelper.ComputeLength(ExtraSteps, 1)
+		Dim lagCount As Integer = MathHelper.Max(ExtraSteps, 1)
 		_maxLag = lagCount
 		ReDim _highValues(_maxLag)
 		ArimaLikelihood.BuildArimaPolynomials(_maxLag, _fixedCount, _lowCount, FlagK, RoundedH, _groupCount, _midCount, _highCount, _cellIndex, _historyLength, _capacitanceValues, _admittanceValues, _filterCoefficientsB, _conductanceValues, _highValues, _lowValues, _denominatorCoefficients)

@@ -13,11 +13,11 @@ Partial Friend NotInheritable Class XbarChartBuilder
                 CurrentCenterBase = BaseSpread
                 LowerFactor = NormalDistribution.LowerFactorFor(_chartParams.mincount(ColumnIndex), LowerLimitValues)
                 UpperLimit = NormalDistribution.UpperLimitFor(_chartParams.mincount(ColumnIndex), MinCountValues)
-                SigmaValue = MathHelper.ComputeLength(CurrentCenterBase, UpperLimit)
+                SigmaValue = MathHelper.Max(CurrentCenterBase, UpperLimit)
                 CenterValue = CenterTable(ColumnIndex, SubIndex)
                 SigmaScaledLow = D3Factor * SigmaMultiplierTable(ColumnIndex, SubIndex)
                 SigmaScaledUp = LowerFactor * SigmaMultiplierTable(ColumnIndex, SubIndex)
-                CurrentSigma = MathHelper.ComputeLength(SigmaScaledLow, SigmaScaledUp)
+                CurrentSigma = MathHelper.Max(SigmaScaledLow, SigmaScaledUp)
                 LowerBarValue = MinBarLower
                 UpperBarValue = MaxBarUpper
             Else
@@ -25,12 +25,12 @@ Partial Friend NotInheritable Class XbarChartBuilder
                 F1MinCount = _chartParams.f1mc
                 AdjustedMinCount = NormalDistribution.AdjustedCountFor(_chartParams.mincount(ColumnIndex))
                 AdjustedSigma = NormalDistribution.AdjustedSigmaFor(_chartParams.mincount(ColumnIndex), AdjustedMinCount)
-                CenterUpperValue = MathHelper.ComputeLength(PreviousCenter, AdjustedMinCount)
-                UpperFactor = MathHelper.ComputeLength(F1MinCount, AdjustedSigma)
+                CenterUpperValue = MathHelper.Max(PreviousCenter, AdjustedMinCount)
+                UpperFactor = MathHelper.Max(F1MinCount, AdjustedSigma)
                 CenterValue = F1CenterTable(ColumnIndex, SubIndex)
                 SigmaScaledLow = F1MinCount * SigmaMultiplierTable(ColumnIndex, SubIndex)
                 SigmaScaledUp = AdjustedSigma * SigmaMultiplierTable(ColumnIndex, SubIndex)
-                CurrentSigma = MathHelper.ComputeLength(SigmaScaledLow, SigmaScaledUp)
+                CurrentSigma = MathHelper.Max(SigmaScaledLow, SigmaScaledUp)
                 LowerBarValue = RangeLowerBar
                 UpperBarValue = RangeUpperBar
             End If

@@ -224,8 +224,8 @@ Partial Friend NotInheritable Class XbarChartBuilder
                     Else
                         k = 0
                     End If
-                    hibound = MathHelper.ComputeLength(_chartParams.rcenter(Math.Abs(ChartTypes(_barCount).Segment)) + k * m, 0)
-                    lowbound = MathHelper.ComputeLength(_chartParams.rcenter(Math.Abs(ChartTypes(_barCount).Segment)) - k * m, 0)
+                    hibound = MathHelper.Max(_chartParams.rcenter(Math.Abs(ChartTypes(_barCount).Segment)) + k * m, 0)
+                    lowbound = MathHelper.Max(_chartParams.rcenter(Math.Abs(ChartTypes(_barCount).Segment)) - k * m, 0)
                     PlotDrawing.AddPlotPoint(_barCount, lowbound, hibound, nullchar(lineKind).Groups(1))
                     lineKind += 1
                 Next m

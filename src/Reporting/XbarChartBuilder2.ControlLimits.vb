@@ -144,13 +144,13 @@ Friend NotInheritable Partial Class XbarChartBuilder2
 				Me.RangeSpreadPrevious = Me.RangeSpreadBase
                 Me.MincountFactor = NormalDistribution.D3Factor(ChartParameters.mincount(Me.ChartIndex), Me.CountTable)
                 Me.SigmaLowerBound = NormalDistribution.WeightFactor(ChartParameters.mincount(Me.ChartIndex), Me.CountWeights)
-                Me.SigmaValue = MathHelper.ComputeLength(Me.RangeSpreadPrevious, Me.SigmaLowerBound)
+                Me.SigmaValue = MathHelper.Max(Me.RangeSpreadPrevious, Me.SigmaLowerBound)
 				
 				Me.CenterValue = Me.MeanTable(Me.ChartIndex, Me.ColumnIndex)
 				
 				Me.PrimaryDeviation = Me.D3Constant * Me.SigmaFactorTable(Me.ChartIndex, Me.ColumnIndex)
 				Me.SecondaryDeviation = Me.MincountFactor * Me.SigmaFactorTable(Me.ChartIndex, Me.ColumnIndex)
-                Me.SigmaEstimate = MathHelper.ComputeLength(Me.PrimaryDeviation, Me.SecondaryDeviation)
+                Me.SigmaEstimate = MathHelper.Max(Me.PrimaryDeviation, Me.SecondaryDeviation)
 				
 				' Snapshot of the extremes taken before this segment's candidates widen them.
 				Me.SbarUpperMin = Me.LowerBarMin
@@ -162,14 +162,14 @@ Friend NotInheritable Partial Class XbarChartBuilder2
                 Me.MeanCountAdjusted = NormalDistribution.AdjustCount(ChartParameters.mincount(Me.ChartIndex))
                 Me.MincountEstimate = NormalDistribution.F1Factor(ChartParameters.mincount(Me.ChartIndex), Me.MeanCountAdjusted)
 				
-                Me.CountEstimate = MathHelper.ComputeLength(Me.PreviousCenter, Me.MeanCountAdjusted)
-                Me.F1Estimate = MathHelper.ComputeLength(Me.F1Constant, Me.MincountEstimate)
+                Me.CountEstimate = MathHelper.Max(Me.PreviousCenter, Me.MeanCountAdjusted)
+                Me.F1Estimate = MathHelper.Max(Me.F1Constant, Me.MincountEstimate)
 				
 				Me.CenterValue = Me.AlternateMeanTable(Me.ChartIndex, Me.ColumnIndex)
 				
 				Me.PrimaryDeviation = Me.F1Constant * Me.SigmaFactorTable(Me.ChartIndex, Me.ColumnIndex)
 				Me.SecondaryDeviation = Me.MincountEstimate * Me.SigmaFactorTable(Me.ChartIndex, Me.ColumnIndex)
-                Me.SigmaEstimate = MathHelper.ComputeLength(Me.PrimaryDeviation, Me.SecondaryDeviation)
+                Me.SigmaEstimate = MathHelper.Max(Me.PrimaryDeviation, Me.SecondaryDeviation)
 				
 				Me.SbarUpperMin = Me.LowerBarMinAlt
 				Me.SbarLowerMax = Me.UpperBarMaxAlt

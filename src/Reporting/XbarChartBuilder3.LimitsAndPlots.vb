@@ -16,11 +16,11 @@ Namespace Reporting
                     GapValue = SigmaBase
                     InterceptValue = NormalDistribution.GetSpreadFactor(_chartParams.mincount(FirstSection), SpreadTable)
                     CenterValue = NormalDistribution.GetSampleFactor(_chartParams.mincount(FirstSection), SampleValues)
-                    SigmaCombined = MathHelper.ComputeLength(GapValue, CenterValue)
+                    SigmaCombined = MathHelper.Max(GapValue, CenterValue)
                     CenterValue2 = CenterTable(FirstSection, ColumnCursor)
                     LimitDeltaPrimary = D3Multiplier * FirstMatrix(FirstSection, ColumnCursor)
                     LimitDeltaSecondary = InterceptValue * FirstMatrix(FirstSection, ColumnCursor)
-                    BiasValue = MathHelper.ComputeLength(LimitDeltaPrimary, LimitDeltaSecondary)
+                    BiasValue = MathHelper.Max(LimitDeltaPrimary, LimitDeltaSecondary)
                     ' These are snapshots of the extremes taken before this subgroup can widen
                     ' them.
                     SavedMinLower = FourthAmount
@@ -30,12 +30,12 @@ Namespace Reporting
                     DriftValue = _chartParams.f1mc
                     RoundedSigma = NormalDistribution.GetC4Factor(_chartParams.mincount(FirstSection))
                     NoiseValue = NormalDistribution.GetC4Spread(_chartParams.mincount(FirstSection), RoundedSigma)
-                    CenterSpreadA = MathHelper.ComputeLength(DeviationValue, RoundedSigma)
-                    ShiftValue = MathHelper.ComputeLength(DriftValue, NoiseValue)
+                    CenterSpreadA = MathHelper.Max(DeviationValue, RoundedSigma)
+                    ShiftValue = MathHelper.Max(DriftValue, NoiseValue)
                     CenterValue2 = MeanTable(FirstSection, ColumnCursor)
                     LimitDeltaPrimary = DriftValue * FirstMatrix(FirstSection, ColumnCursor)
                     LimitDeltaSecondary = NoiseValue * FirstMatrix(FirstSection, ColumnCursor)
-                    BiasValue = MathHelper.ComputeLength(LimitDeltaPrimary, LimitDeltaSecondary)
+                    BiasValue = MathHelper.Max(LimitDeltaPrimary, LimitDeltaSecondary)
                     SavedMinLower = MinSecondaryLower
                     SavedMaxUpper = FirstPeak
                 End If

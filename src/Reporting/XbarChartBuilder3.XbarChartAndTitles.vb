@@ -100,8 +100,8 @@ Partial Friend NotInheritable Class XbarChartBuilder3
 						dk1 = 0.0#
 					End If
 
-					upper = MathHelper.ComputeLength(_chartParams.rcenter(Math.Abs(BarTypes(_subgroupIndex).Segment)) + (dk1 * K), 0.0#)
-					lower = MathHelper.ComputeLength(_chartParams.rcenter(Math.Abs(BarTypes(_subgroupIndex).Segment)) + (dk1 * (-K)), 0.0#)
+					upper = MathHelper.Max(_chartParams.rcenter(Math.Abs(BarTypes(_subgroupIndex).Segment)) + (dk1 * K), 0.0#)
+					lower = MathHelper.Max(_chartParams.rcenter(Math.Abs(BarTypes(_subgroupIndex).Segment)) + (dk1 * (-K)), 0.0#)
 					DensityPlotTypes.AddPlotPoint(_subgroupIndex, lower, upper, pPage(plotnum).Groups(1))
 					plotnum = CType(CInt(plotnum) + 1, DensityPlotTypes.PlotLineKind)
 				Next K

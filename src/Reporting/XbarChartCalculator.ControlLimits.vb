@@ -15,11 +15,11 @@ Friend NotInheritable Partial Class XbarChartCalculator
                 Factor = FirstStageBase
                 Yield = NormalDistribution.SeriesValue(_parameters.mincount(_rowIndex), Results)
                 Limit = NormalDistribution.PolynomialValue(_parameters.mincount(_rowIndex), Coefficients)
-                Capacity = MathHelper.ComputeLength(Factor, Limit)
+                Capacity = MathHelper.Max(Factor, Limit)
                 Stress = ControlLimitTable(_rowIndex, Anchor)
                 Angle = ChartD3Value * _sigmaTable(_rowIndex, Anchor)
                 Slope = Yield * _sigmaTable(_rowIndex, Anchor)
-                Rotation = MathHelper.ComputeLength(Angle, Slope)
+                Rotation = MathHelper.Max(Angle, Slope)
                 ' Read before this row's bands move Lambda and Kappa, so Quotient and Baseline
                 ' hold the extent as it stood after the previous row.
                 Quotient = Lambda
@@ -29,12 +29,12 @@ Friend NotInheritable Partial Class XbarChartCalculator
                 Force = _parameters.f1mc
                 Cover = NormalDistribution.CountFactor(_parameters.mincount(_rowIndex))
                 Displacement = NormalDistribution.ScaledCountFactor(_parameters.mincount(_rowIndex), Cover)
-                Load = MathHelper.ComputeLength(Thickness, Cover)
-                Weight = MathHelper.ComputeLength(Force, Displacement)
+                Load = MathHelper.Max(Thickness, Cover)
+                Weight = MathHelper.Max(Force, Displacement)
                 Stress = Jacobian(_rowIndex, Anchor)
                 Angle = Force * _sigmaTable(_rowIndex, Anchor)
                 Slope = Displacement * _sigmaTable(_rowIndex, Anchor)
-                Rotation = MathHelper.ComputeLength(Angle, Slope)
+                Rotation = MathHelper.Max(Angle, Slope)
                 Quotient = Mu
                 Baseline = Phi
             End If

@@ -64,8 +64,8 @@ Partial Friend NotInheritable Class XbarChartCalculator
                     Else
                         targetUsed = 0
                     End If
-                    targetUpper = MathHelper.ComputeLength(_parameters.rcenter(XbarPoints(_segmentIndex).Segment) + targetUsed * k, 0)
-                    targetLower = MathHelper.ComputeLength(_parameters.rcenter(XbarPoints(_segmentIndex).Segment) + targetUsed * (-k), 0)
+                    targetUpper = MathHelper.Max(_parameters.rcenter(XbarPoints(_segmentIndex).Segment) + targetUsed * k, 0)
+                    targetLower = MathHelper.Max(_parameters.rcenter(XbarPoints(_segmentIndex).Segment) + targetUsed * (-k), 0)
                     DensityPlotTypes.AddPlotPoint(_segmentIndex, targetLower, targetUpper, elimit(targetidx).Groups(1))
                     targetidx = CType(targetidx + 1, DensityPlotTypes.PlotLineKind)
                 Next
@@ -199,8 +199,8 @@ Partial Friend NotInheritable Class XbarChartCalculator
                             ' center 10 and sigma 0.2 give 3, so with CuSumK 0.5 and both sums at
                             ' 0 the upper input is 2.5 and the lower input is -3.5.
                             Mach = (XbarPoints(_segmentIndex).xbar - _parameters.XCenter(_rowIndex)) / _parameters.XSigma(_rowIndex)
-                            Velocity = MathHelper.ComputeLength(0, Mach - _parameters.CuSumK + Velocity)
-                            Acceleration = MathHelper.ComputeLength(0, -Mach - _parameters.CuSumK + Acceleration)
+                            Velocity = MathHelper.Max(0, Mach - _parameters.CuSumK + Velocity)
+                            Acceleration = MathHelper.Max(0, -Mach - _parameters.CuSumK + Acceleration)
                             ' The sums are stored before the H check below, so a point that
                             ' crosses H keeps its crossing value on the chart while the running
                             ' sum restarts for the next point.
