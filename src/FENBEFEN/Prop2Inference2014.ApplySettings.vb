@@ -10,9 +10,9 @@ Partial Public NotInheritable Class Prop2Inference2014
 	''' </summary>
 	Private Sub ApplyCoreSettings()
 		' The primary, tertiary and quaternary stages all take their limit from record 218.
-		Profile.PrimaryStage.MaxN = Reporting.MathHelper.GetMaxN(Records(218).ParagraphValues(0))
-		Profile.TertiaryStage.MaxN = Reporting.MathHelper.GetMaxN(Records(218).ParagraphValues(0))
-		Profile.QuaternaryStage.MaxN = Reporting.MathHelper.GetMaxN(Records(218).ParagraphValues(0))
+		Profile.PrimaryStage.MaxN = Reporting.MathHelper.ReadDouble(Records(218).ParagraphValues(0))
+		Profile.TertiaryStage.MaxN = Reporting.MathHelper.ReadDouble(Records(218).ParagraphValues(0))
+		Profile.QuaternaryStage.MaxN = Reporting.MathHelper.ReadDouble(Records(218).ParagraphValues(0))
 		' CInt rounds halves to even, so a stored 2.5 becomes 2 and 3.5 becomes 4.
 		Profile.ShowItem1 = CInt(Records(153).ParagraphValues(0))
 		Profile.ShowItem2 = CInt(Records(154).ParagraphValues(0))

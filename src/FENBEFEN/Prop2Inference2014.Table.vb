@@ -15,7 +15,7 @@ Partial Public NotInheritable Class Prop2Inference2014
         Else
             Profile.equalv = 0
         End If
-        Profile.sm1 = Math.Abs(MathHelper.CumulativeProbability(Records(44).ParagraphValues(0)))
+        Profile.sm1 = Math.Abs(MathHelper.ReadDouble(Records(44).ParagraphValues(0)))
 
         With Profile.InputRecord
             Profile.Count11 = .Cell11

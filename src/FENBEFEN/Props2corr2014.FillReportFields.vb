@@ -21,8 +21,8 @@ Partial Public NotInheritable Class Props2corr2014
 
 		' Abs keeps vSamplesize non-negative whatever sign the cumulative probability returns. Both
 		' copies are computed from the same input.
-		_calcState.vSamplesize = Abs(Reporting.MathHelper.CumulativeProbability(_dataRows(44).ParagraphValues(0)))
-		_calcState.InputRecord.Kappa = Abs(Reporting.MathHelper.CumulativeProbability(_dataRows(44).ParagraphValues(0)))
+		_calcState.vSamplesize = Abs(Reporting.MathHelper.ReadDouble(_dataRows(44).ParagraphValues(0)))
+		_calcState.InputRecord.Kappa = Abs(Reporting.MathHelper.ReadDouble(_dataRows(44).ParagraphValues(0)))
 
 		' Every text uses the same _lookupOffset, so changing it shifts all labels together.
 		_calcState.TitleText = Reporting.ValueFormatter.GetText(_dataRows(457).ParagraphValues(0), _lookupOffset)

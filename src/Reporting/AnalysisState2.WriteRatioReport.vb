@@ -62,7 +62,7 @@ Partial Friend NotInheritable Class AnalysisState2
             ' A single sale has no spread, so column 11 shows the per-sale value directly.
             If _sampleSize = 1 Then
                 _rowValues(11) = ValueFormatter.FormatValue(_scaleFactor * CriticalValue, AppraisalFormat.RatioStats)
-            ElseIf MathHelper.CheckSampleSize(_sampleSize) <> 0 Then
+            ElseIf MathHelper.IsOdd(_sampleSize) <> 0 Then
                 ' When fewer than one unit remains after trimming, the group total is shown
                 ' instead of dividing by Wedge.
                 If Wedge < 1 Then

@@ -147,7 +147,7 @@ Public Sub ComputeMannWhitney(ByRef d As Boundaries.MannWhitneytype)
                 End If
                 If m1 Mod 10000 = 0 Then NoteWriter.AppendText(n.RichTextBox_Notes, StringTable.GetString(570922) & CStr(m1))
 
-                value = MathHelper.Transform(e(m1), -g)
+                value = MathHelper.AddValues(e(m1), -g)
                 mt = value
                 ' mt starts at the first power, so each pass raises it one more power, from 2 up
                 ' to i.

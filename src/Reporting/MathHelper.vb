@@ -134,10 +134,6 @@ Module MathHelper
         Return ReadDouble(text)
     End Function
 
-    Function GetMaxN(ByVal text As String) As Double
-        Return ReadDouble(text)
-    End Function
-
     Function SafeVal(ByVal text As String) As Double
         Return ReadDouble(text)
     End Function
@@ -147,10 +143,6 @@ Module MathHelper
     End Function
 
     Function ReadConstant(ByVal text As String) As Double
-        Return ReadDouble(text)
-    End Function
-
-    Function CumulativeProbability(ByVal text As String) As Double
         Return ReadDouble(text)
     End Function
 
@@ -318,10 +310,6 @@ Module MathHelper
         Return first + second
     End Function
 
-    Function Transform(ByVal first As Double, ByVal second As Double) As Double
-        Return first + second
-    End Function
-
     ''' <summary>1 when value is the missing marker -1.7E+308, else 0.</summary>
     Function CheckMissing(ByVal value As Double) As Integer
         Return If(value = Missing, 1, 0)
@@ -331,20 +319,12 @@ Module MathHelper
         Return CheckMissing(value)
     End Function
 
-    Function IsZero(ByVal value As Double) As Integer
-        Return CheckMissing(value)
-    End Function
-
     Function MissingFlag(ByVal value As Double) As Integer
         Return CheckMissing(value)
     End Function
 
     Function IsOdd(ByVal value As Double) As Boolean
         Return CLng(Math.Floor(value)) Mod 2 <> 0
-    End Function
-
-    Function CheckSampleSize(ByVal value As Double) As Boolean
-        Return IsOdd(value)
     End Function
 
 #End Region
@@ -418,10 +398,6 @@ Module MathHelper
     End Function
 
     Function ASin(ByVal value As Double) As Double
-        Return Math.Asin(value)
-    End Function
-
-    Function ZScore(ByVal value As Double) As Double
         Return Math.Asin(value)
     End Function
 

@@ -107,9 +107,9 @@ Namespace Reporting
                     _rowValues(1) = StringTable.GetString(862792)
                 Else
                     _rowValues(1) = _model.Mdl.XLab(_rowIndex)
-                    ' Cells 2 to 6 are only filled when IsZero returns 0 for LastSS. Otherwise
+                    ' Cells 2 to 6 are only filled when CheckMissing returns 0 for LastSS. Otherwise
                     ' only the label is printed.
-                    If MathHelper.IsZero(_model.Mat.LastSS(_rowIndex)) = 0 Then
+                    If MathHelper.CheckMissing(_model.Mat.LastSS(_rowIndex)) = 0 Then
                         ' R-squared with this term's LastSS removed. Example: SSModel 80, LastSS
                         ' 10 and SSTotal 100 give 0.70.
                         _rowValues(2) = ValueFormatter.FormatValue((_model.SSModel - _model.Mat.LastSS(_rowIndex)) / _model.SSTotal, _model.Fmt(2))

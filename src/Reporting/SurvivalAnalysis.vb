@@ -360,7 +360,7 @@ PastLoop1:
 
                                         ' Z compares the row's survival with the target on the
                                         ' scale chosen by CL_Type: 1 is linear, 2 is the log of
-                                        ' minus log, and any other value uses MathHelper.ZScore of
+                                        ' minus log, and any other value uses MathHelper.ArcSin of
                                         ' the square roots. ConTimeMin is the first row with Z ≤
                                         ' ZAlpha; ConTimeMax advances while Z ≥ -ZAlpha.
                                         Select Case Pw.CL_Type
@@ -379,7 +379,7 @@ PastLoop1:
                                                     ZStatistic = ZStatistic * GVal * .ST.Value / .ST.SE
                                                 End If
                                             Case Else
-                                                ZStatistic = MathHelper.ZScore(Math.Sqrt(.ST.Value)) - MathHelper.ZScore(Math.Sqrt(1 - PctLen))
+                                                ZStatistic = MathHelper.ArcSin(Math.Sqrt(.ST.Value)) - MathHelper.ArcSin(Math.Sqrt(1 - PctLen))
                                                 ZStatistic = ZStatistic * Math.Sqrt(Math.Abs(.ST.Value * (1 - .ST.Value)))
                                                 ZStatistic = (ZStatistic + ZStatistic) / .ST.SE
                                         End Select
@@ -990,7 +990,7 @@ PastLoop1:
                                                     ZStatistic = ZStatistic * GVal * .ST.Value / .ST.SE
                                                 End If
                                             Case Else
-                                                ZStatistic = MathHelper.ZScore(Math.Sqrt(.ST.Value)) - MathHelper.ZScore(Math.Sqrt(1 - PctLen))
+                                                ZStatistic = MathHelper.ArcSin(Math.Sqrt(.ST.Value)) - MathHelper.ArcSin(Math.Sqrt(1 - PctLen))
                                                 ZStatistic = ZStatistic * Math.Sqrt(Math.Abs(.ST.Value * (1 - .ST.Value)))
                                                 ZStatistic = (ZStatistic + ZStatistic) / .ST.SE
                                         End Select
