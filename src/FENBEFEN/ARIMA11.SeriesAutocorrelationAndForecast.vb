@@ -28,7 +28,7 @@ Partial Public NotInheritable Class ARIMA11
             If _isMissing = 1 Then Series(DataLength) = -1.7E+308
 
             'Find largest and smallest values
-            Call MathHelper.ClampValue(Series(DataLength), MinValue, MaxValue)
+            Call MathHelper.WidenRange(Series(DataLength), MinValue, MaxValue)
 
             If UseLogScale = 1 Then
                 ' Logs need positive values, so zero and negatives are treated as missing and
@@ -95,7 +95,7 @@ Partial Public NotInheritable Class ARIMA11
             For SectionOneIndex = 1 To SampleSize
 
                 ' Runs after filling, so filled values pass through it too.
-                Series(SectionOneIndex) = MathHelper.RoundValue(Series(SectionOneIndex))
+                Series(SectionOneIndex) = MathHelper.CommonLog(Series(SectionOneIndex))
             Next SectionOneIndex
         End If
 

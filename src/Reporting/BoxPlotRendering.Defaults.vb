@@ -342,14 +342,14 @@ Partial Module BoxPlotRendering
             With summaries(group)
                 If .N = 0 Then Continue For
                 If bp.Box.ShowBoxPlot <> 0 Then
-                    MathHelper.ClampValue(.Q25, minValue, maxValue)
-                    MathHelper.ClampValue(.Q75, minValue, maxValue)
+                    MathHelper.WidenRange(.Q25, minValue, maxValue)
+                    MathHelper.WidenRange(.Q75, minValue, maxValue)
                     If whiskers Then
-                        MathHelper.ClampValue(.LowerAdjacent, minValue, maxValue)
-                        MathHelper.ClampValue(.UpperAdjacent, minValue, maxValue)
+                        MathHelper.WidenRange(.LowerAdjacent, minValue, maxValue)
+                        MathHelper.WidenRange(.UpperAdjacent, minValue, maxValue)
                     End If
                 End If
-                If means Then MathHelper.ClampValue(.Mean, minValue, maxValue)
+                If means Then MathHelper.WidenRange(.Mean, minValue, maxValue)
             End With
         Next
     End Sub
@@ -361,8 +361,8 @@ Partial Module BoxPlotRendering
             With bp.PTile.Seg(s)
                 If .Active <> 1 OrElse .UpperQ Is Nothing Then Continue For
                 For group As Integer = 1 To Math.Min(bp.Box.NumGroupsActive, .UpperQ.Length - 1)
-                    MathHelper.ClampValue(.LowerQ(group), minValue, maxValue)
-                    MathHelper.ClampValue(.UpperQ(group), minValue, maxValue)
+                    MathHelper.WidenRange(.LowerQ(group), minValue, maxValue)
+                    MathHelper.WidenRange(.UpperQ(group), minValue, maxValue)
                 Next
             End With
         Next
@@ -373,8 +373,8 @@ Partial Module BoxPlotRendering
         With bp.ErrBar
             If .ShowErrorBar = 0 OrElse .ErrLow Is Nothing OrElse (.ShowLine = 0 AndAlso .ShowCrossBar = 0) Then Exit Sub
             For group As Integer = 1 To Math.Min(bp.Box.NumGroupsActive, .ErrLow.Length - 1)
-                MathHelper.ClampValue(.ErrLow(group), minValue, maxValue)
-                MathHelper.ClampValue(.ErrHigh(group), minValue, maxValue)
+                MathHelper.WidenRange(.ErrLow(group), minValue, maxValue)
+                MathHelper.WidenRange(.ErrHigh(group), minValue, maxValue)
             Next
         End With
     End Sub
@@ -384,7 +384,7 @@ Partial Module BoxPlotRendering
         With bp.ErrBar
             If .ShowErrorBar = 0 OrElse .Mean Is Nothing Then Exit Sub
             For group As Integer = 1 To Math.Min(bp.Box.NumGroupsActive, .Mean.Length - 1)
-                MathHelper.ClampValue(.Mean(group), minValue, maxValue)
+                MathHelper.WidenRange(.Mean(group), minValue, maxValue)
             Next
         End With
     End Sub
@@ -402,8 +402,8 @@ Partial Module BoxPlotRendering
         Next
         Dim points As Boolean = (bp.Box.ShowBoxPlot <> 0 AndAlso outliers) OrElse bp.Box.ShowDotPlot <> 0 OrElse (bp.ErrBar.ShowErrorBar <> 0 AndAlso bp.ErrBar.ShowRawSymbol <> 0) OrElse bp.Density.ShowDensity <> 0
         If Not points Then Exit Sub
-        MathHelper.ClampValue(values(order(1)), minValue, maxValue)
-        MathHelper.ClampValue(values(order(bp.PD.N)), minValue, maxValue)
+        MathHelper.WidenRange(values(order(1)), minValue, maxValue)
+        MathHelper.WidenRange(values(order(bp.PD.N)), minValue, maxValue)
     End Sub
 
     ''' <summary>Widens the value range by the extra symbols that are shown, at their place on the value axis.</summary>
@@ -413,7 +413,7 @@ Partial Module BoxPlotRendering
         For i As Integer = 1 To Math.Min(bp.ExtraSymbols.NumRefs, bp.ExtraSymbols.Ref.Length - 1)
             With bp.ExtraSymbols.Ref(i)
                 If .Active = 0 OrElse Not IsNumeric(.LocationY) Then Continue For
-                MathHelper.ClampValue(AxisUtil.ConvertToLogShift(CDbl(.LocationY), axis.Scale, axis.LogBaseId), minValue, maxValue)
+                MathHelper.WidenRange(AxisUtil.ConvertToLogShift(CDbl(.LocationY), axis.Scale, axis.LogBaseId), minValue, maxValue)
             End With
         Next
     End Sub
@@ -424,9 +424,9 @@ Partial Module BoxPlotRendering
     ''' </summary>
     Private Sub DetermineMinAndMaxOfDataSet(ByRef maxValue As Double, ByRef minValue As Double, ByVal bp As BoxPlotStructure, ByVal values() As Double, ByVal upper() As Double, ByVal lower() As Double, ByVal order() As Integer)
         For i As Integer = 1 To bp.PD.N
-            MathHelper.ClampValue(values(i), minValue, maxValue)
-            MathHelper.ClampValue(upper(i), minValue, maxValue)
-            MathHelper.ClampValue(lower(i), minValue, maxValue)
+            MathHelper.WidenRange(values(i), minValue, maxValue)
+            MathHelper.WidenRange(upper(i), minValue, maxValue)
+            MathHelper.WidenRange(lower(i), minValue, maxValue)
         Next
     End Sub
 

@@ -135,16 +135,16 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 					XBars(TableColumns).XPriLimits.Upper = _chartParams.Mean(Columns) + Conductivity
 					XBars(TableColumns).XPriLimits.Lower = _chartParams.Mean(Columns) - Conductivity
 					'Graph limit lines.
-					MathHelper.ClampValue(XBars(TableColumns).XPriLimits.Upper, Wavelength, Amplitude)
-					MathHelper.ClampValue(XBars(TableColumns).XPriLimits.Lower, Wavelength, Amplitude)
+					MathHelper.WidenRange(XBars(TableColumns).XPriLimits.Upper, Wavelength, Amplitude)
+					MathHelper.WidenRange(XBars(TableColumns).XPriLimits.Lower, Wavelength, Amplitude)
 				End If
 				If _chartParams.SecondaryFlag = 1 Then
 					Conductivity = _chartParams.SecondaryMult * Deviation
 					XBars(TableColumns).XSecLimits.Upper = _chartParams.Mean(Columns) + Conductivity
 					XBars(TableColumns).XSecLimits.Lower = _chartParams.Mean(Columns) - Conductivity
 					'Graph limit lines.
-					MathHelper.ClampValue(XBars(TableColumns).XSecLimits.Upper, Wavelength, Amplitude)
-					MathHelper.ClampValue(XBars(TableColumns).XSecLimits.Lower, Wavelength, Amplitude)
+					MathHelper.WidenRange(XBars(TableColumns).XSecLimits.Upper, Wavelength, Amplitude)
+					MathHelper.WidenRange(XBars(TableColumns).XSecLimits.Lower, Wavelength, Amplitude)
 				End If
 
 				' The X-bar limits are already set at this point. Mean is now reused for the range
@@ -173,14 +173,14 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 					Conductivity = _chartParams.PrimaryMult * Deviation
 					XBars(TableColumns).Rprilimits.Upper = _chartParams.Mean(Columns) + Conductivity
 					' A range or SD cannot be negative, so the lower limit is floored at 0 before
-					' it is passed to ClampValue.
+					' it is passed to WidenRange.
 					If _chartParams.Mean(Columns) - Conductivity < 0 Then 'Effectively zero.
 						XBars(TableColumns).Rprilimits.Lower = 0
 					Else
 						XBars(TableColumns).Rprilimits.Lower = _chartParams.Mean(Columns) - Conductivity
 					End If
-					MathHelper.ClampValue(XBars(TableColumns).Rprilimits.Upper, [Error], Efficiency)
-					MathHelper.ClampValue(XBars(TableColumns).Rprilimits.Lower, [Error], Efficiency)
+					MathHelper.WidenRange(XBars(TableColumns).Rprilimits.Upper, [Error], Efficiency)
+					MathHelper.WidenRange(XBars(TableColumns).Rprilimits.Lower, [Error], Efficiency)
 				End If
 				If _chartParams.SecondaryFlag = 1 Then
 					Conductivity = _chartParams.SecondaryMult * Deviation
@@ -190,8 +190,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 					Else
 						XBars(TableColumns).RSecLimits.Lower = _chartParams.Mean(Columns) - Conductivity
 					End If
-					MathHelper.ClampValue(XBars(TableColumns).RSecLimits.Upper, [Error], Efficiency)
-					MathHelper.ClampValue(XBars(TableColumns).RSecLimits.Lower, [Error], Efficiency)
+					MathHelper.WidenRange(XBars(TableColumns).RSecLimits.Upper, [Error], Efficiency)
+					MathHelper.WidenRange(XBars(TableColumns).RSecLimits.Lower, [Error], Efficiency)
 				End If
 			End If
 		Next TableColumns

@@ -256,8 +256,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                         If Flags(ColumnNumber) = False Then
                             Mass = CDbl(Extras(ColumnNumber))
                             Moments(ColumnNumber) = Mass
-                            Call MathHelper.ClampValue(Mass, Velocity, Frequency)
-                            Call MathHelper.ClampValue(Mass, Slip, Harmonic)
+                            Call MathHelper.WidenRange(Mass, Velocity, Frequency)
+                            Call MathHelper.WidenRange(Mass, Slip, Harmonic)
                             Capacity += Moments(ColumnNumber)
                             ColumnIndex += 1
                             XBars(TableColumns).RawData(ColumnIndex) = Mass
@@ -305,8 +305,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                         XBars(TableColumns).ErLimits.Lower = -1.7E+308
                     End If
 
-                    Call MathHelper.ClampValue(XBars(TableColumns).Range, Gain, Bias)
-                    Call MathHelper.ClampValue(XBars(TableColumns).xbar, Reserve, Demand)
+                    Call MathHelper.WidenRange(XBars(TableColumns).Range, Gain, Bias)
+                    Call MathHelper.WidenRange(XBars(TableColumns).xbar, Reserve, Demand)
 
                     If ColumnIndex > 0 And Columns > 0 Then
                         If ColumnIndex < _chartParams.mincount(Columns) Then
@@ -376,7 +376,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                             If Columns > 0 Then
                                 Amplitudes(Columns) += XBars(TableColumns).SD * XBars(TableColumns).SD * (ColumnIndex - 1)
                             End If
-                            Call MathHelper.ClampValue(XBars(TableColumns).SD, Relaxation, Creep)
+                            Call MathHelper.WidenRange(XBars(TableColumns).SD, Relaxation, Creep)
 
                             'sigma sum
                             If Columns > 0 Then
@@ -497,8 +497,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                                     ' Extras is indexed by that variable.
                                     Mass = CDbl(Extras(Values(ColumnNumber).VarNo))
                                     Moments(ColumnNumber) = Mass
-                                    Call MathHelper.ClampValue(Mass, Velocity, Frequency)
-                                    Call MathHelper.ClampValue(Mass, Slip, Harmonic)
+                                    Call MathHelper.WidenRange(Mass, Velocity, Frequency)
+                                    Call MathHelper.WidenRange(Mass, Slip, Harmonic)
                                     Capacity += Moments(ColumnNumber)
                                     ColumnIndex += 1
                                     XBars(TableColumns).RawData(ColumnIndex) = Mass
@@ -540,8 +540,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                                 XBars(TableColumns).ErLimits.Lower = -1.7E+308
                             End If
 
-                            Call MathHelper.ClampValue(XBars(TableColumns).Range, Gain, Bias)
-                            Call MathHelper.ClampValue(XBars(TableColumns).xbar, Reserve, Demand)
+                            Call MathHelper.WidenRange(XBars(TableColumns).Range, Gain, Bias)
+                            Call MathHelper.WidenRange(XBars(TableColumns).xbar, Reserve, Demand)
 
                             If ColumnIndex > 0 And Columns > 0 Then
                                 If ColumnIndex < _chartParams.mincount(Columns) Then
@@ -607,7 +607,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                                     If Columns > 0 Then
                                         Amplitudes(Columns) += XBars(TableColumns).SD * XBars(TableColumns).SD * (ColumnIndex - 1)
                                     End If
-                                    Call MathHelper.ClampValue(XBars(TableColumns).SD, Relaxation, Creep)
+                                    Call MathHelper.WidenRange(XBars(TableColumns).SD, Relaxation, Creep)
 
                                     'sigma sum
                                     If Columns > 0 Then
@@ -712,7 +712,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                         Limit = Limit + 1
                         XBars(TableColumns).Range = Math.Abs(MaxValue - Skew)
 
-                        Call MathHelper.ClampValue(XBars(TableColumns).Range, Gain, Bias)
+                        Call MathHelper.WidenRange(XBars(TableColumns).Range, Gain, Bias)
 
                         Tension = Tension + XBars(TableColumns).Range
                     Else

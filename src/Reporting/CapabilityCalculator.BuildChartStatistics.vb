@@ -183,7 +183,7 @@ Partial Friend NotInheritable Class CapabilityCalculator
 					ColumnCount = 0
 					ChiSquare = 0.0#
 					' Range is the spread between Entropy and Divergence after every present value
-					' has passed through ClampValue.
+					' has passed through WidenRange.
 					Divergence = 1.7E+308
 					Entropy = -1.7E+308
 
@@ -193,8 +193,8 @@ Partial Friend NotInheritable Class CapabilityCalculator
 						If Not Entries(Level).IsMissing Then
 							Skew = CDbl(Records(Entries(Level).VarNo))
 							Targets(Level) = Skew
-							MathHelper.ClampValue(Skew, Lambda, Bias)
-							MathHelper.ClampValue(Skew, Divergence, Entropy)
+							MathHelper.WidenRange(Skew, Lambda, Bias)
+							MathHelper.WidenRange(Skew, Divergence, Entropy)
 							ChiSquare = ChiSquare + Targets(Level)
 
 							ColumnCount = ColumnCount + 1
@@ -241,8 +241,8 @@ Partial Friend NotInheritable Class CapabilityCalculator
 
 					' compute min and max ranges and subgroup means.
 
-					MathHelper.ClampValue(SubgroupRows(CurrentRow).Range, Exponent, Multiplier)
-					MathHelper.ClampValue(SubgroupRows(CurrentRow).xbar, Loss, Gain)
+					MathHelper.WidenRange(SubgroupRows(CurrentRow).Range, Exponent, Multiplier)
+					MathHelper.WidenRange(SubgroupRows(CurrentRow).xbar, Loss, Gain)
 
 					If ColumnCount > 0 And Layer > 0 Then
 						If ColumnCount < QcParams.mincount(Layer) Then _
@@ -283,7 +283,7 @@ Partial Friend NotInheritable Class CapabilityCalculator
 
 						If SubgroupRows(CurrentRow).SD > 0.0# Then
 							SubgroupRows(CurrentRow).SD = Math.Sqrt(SubgroupRows(CurrentRow).SD / (ColumnCount - 1))
-							MathHelper.ClampValue(SubgroupRows(CurrentRow).SD, Friction, Momentum)
+							MathHelper.WidenRange(SubgroupRows(CurrentRow).SD, Friction, Momentum)
 							If Layer > 0 Then _
 							Buffer(Layer) = Buffer(Layer) + SubgroupRows(CurrentRow).SD
 						End If
@@ -363,7 +363,7 @@ Partial Friend NotInheritable Class CapabilityCalculator
 					If Angle <> -1.7E+308 And Confidence <> -1.7E+308 Then
 						Revision = Revision + 1
 						SubgroupRows(CurrentRow).Range = Math.Abs(Angle - Confidence)
-						MathHelper.ClampValue(SubgroupRows(CurrentRow).Range, Exponent, Multiplier)
+						MathHelper.WidenRange(SubgroupRows(CurrentRow).Range, Exponent, Multiplier)
 						Noise = Noise + SubgroupRows(CurrentRow).Range
 					Else
 						SubgroupRows(CurrentRow).Range = -1.7E+308

@@ -74,7 +74,7 @@ Namespace Reporting
         '
         Private Sub ComputeCusum()
 
-            ' Total and Weight hold +CusumH and -CusumH as the bounds passed to ClampValue.
+            ' Total and Weight hold +CusumH and -CusumH as the bounds passed to WidenRange.
             Total = QcParams.CusumH
             Weight = -QcParams.CusumH
 
@@ -120,8 +120,8 @@ Namespace Reporting
                                     SubgroupRows(CurrentRow).Cusum.Upper = Wavelength
                                     SubgroupRows(CurrentRow).Cusum.Lower = -Frequency
 
-                                    MathHelper.ClampValue(Wavelength, Weight, Total)
-                                    MathHelper.ClampValue(-Frequency, Weight, Total)
+                                    MathHelper.WidenRange(Wavelength, Weight, Total)
+                                    MathHelper.WidenRange(-Frequency, Weight, Total)
 
                                     ' After a signal the sum restarts at 0, or at CusumH / 2 when
                                     ' CuSumRestart is set. For example, with CusumH 5 the next row

@@ -57,8 +57,8 @@ Namespace Reporting
                         XBars(Column).XPriLimits.Lower = ChartParams.Mean(SampleIndex) - Stroke
                         'Compare the current limits to the min and max values of the limits chosen
                         'so far.  If the current limits are outside this range, readjust the range limits.
-                        MathHelper.ClampValue(XBars(Column).XPriLimits.Upper, Roll, Tilt)
-                        MathHelper.ClampValue(XBars(Column).XPriLimits.Lower, Roll, Tilt)
+                        MathHelper.WidenRange(XBars(Column).XPriLimits.Upper, Roll, Tilt)
+                        MathHelper.WidenRange(XBars(Column).XPriLimits.Lower, Roll, Tilt)
                     End If
                     'Generate secondary.  Process limits similar to primary.
                     If ChartParams.SecondaryFlag = 1 Then
@@ -68,8 +68,8 @@ Namespace Reporting
                         Stroke = ChartParams.SecondaryMult * Quotient
                         XBars(Column).XSecLimits.Upper = ChartParams.Mean(SampleIndex) + Stroke
                         XBars(Column).XSecLimits.Lower = ChartParams.Mean(SampleIndex) - Stroke
-                        MathHelper.ClampValue(XBars(Column).XSecLimits.Upper, Roll, Tilt)
-                        MathHelper.ClampValue(XBars(Column).XSecLimits.Lower, Roll, Tilt)
+                        MathHelper.WidenRange(XBars(Column).XSecLimits.Upper, Roll, Tilt)
+                        MathHelper.WidenRange(XBars(Column).XSecLimits.Lower, Roll, Tilt)
                     End If
 
                     'Set the mean for the current data group (for sd range chart) 
@@ -115,10 +115,10 @@ Namespace Reporting
                             XBars(Column).Rprilimits.Lower = ChartParams.Mean(SampleIndex) - Stroke
                         End If
                         's - meant to get Sd range 
-                        MathHelper.ClampValue(XBars(Column).Rprilimits.Upper, Shrink, Stretch)
+                        MathHelper.WidenRange(XBars(Column).Rprilimits.Upper, Shrink, Stretch)
                         ' Shrink and Stretch track the spread-chart extremes in the same way Roll
                         ' and Tilt track the X-bar extremes.
-                        MathHelper.ClampValue(XBars(Column).Rprilimits.Lower, Shrink, Stretch)
+                        MathHelper.WidenRange(XBars(Column).Rprilimits.Lower, Shrink, Stretch)
                     End If
 
                     If ChartParams.SecondaryFlag = 1 Then
@@ -132,8 +132,8 @@ Namespace Reporting
                             XBars(Column).RSecLimits.Lower = ChartParams.Mean(SampleIndex) - Stroke
                         End If
                         's - meant to get Sd range
-                        MathHelper.ClampValue(XBars(Column).RSecLimits.Upper, Shrink, Stretch)
-                        MathHelper.ClampValue(XBars(Column).RSecLimits.Lower, Shrink, Stretch)
+                        MathHelper.WidenRange(XBars(Column).RSecLimits.Upper, Shrink, Stretch)
+                        MathHelper.WidenRange(XBars(Column).RSecLimits.Lower, Shrink, Stretch)
                     End If
                 End If
             Next

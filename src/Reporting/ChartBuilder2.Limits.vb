@@ -103,10 +103,10 @@ Partial Friend NotInheritable Class ChartBuilder2
 			' The upper spec is fitted only when its flag is exactly -1 (True), while the lower
 			' spec is fitted on any non-zero flag.
 			If ChartParams.UpperSpecFlag = -1 Then
-				MathHelper.ClampValue(ChartParams.UpperSpec, Humidity, Sound)
+				MathHelper.WidenRange(ChartParams.UpperSpec, Humidity, Sound)
 			End If
 			If ChartParams.LowerSpecFlag <> 0 Then
-				MathHelper.ClampValue(ChartParams.LowerSpec, Humidity, Sound)
+				MathHelper.WidenRange(ChartParams.LowerSpec, Humidity, Sound)
 			End If
 		End If
 		' Stored sigma divides by sqrt(MaxCount), but the axis extents use each subgroup's own

@@ -223,8 +223,8 @@ Namespace Reporting
                                 ' Damping and Stiffness track the overall minimum and maximum
                                 ' across all kept rows. Heave and Yaw do the same for this row
                                 ' only.
-                                Call MathHelper.ClampValue(Energy, Damping, Stiffness)
-                                Call MathHelper.ClampValue(Energy, Heave, Yaw)
+                                Call MathHelper.WidenRange(Energy, Damping, Stiffness)
+                                Call MathHelper.WidenRange(Energy, Heave, Yaw)
 
                                 Light += Envelope(Index1)
                                 ColumnIndex = ColumnIndex + 1
@@ -270,8 +270,8 @@ Namespace Reporting
 
                         ' Clearance and Margin bound the ranges of all kept rows, and Humidity and
                         ' Sound bound their means, including rows outside any segment.
-                        Call MathHelper.ClampValue(XBars(Column).Range, Clearance, Margin)
-                        Call MathHelper.ClampValue(XBars(Column).xbar, Humidity, Sound)
+                        Call MathHelper.WidenRange(XBars(Column).Range, Clearance, Margin)
+                        Call MathHelper.WidenRange(XBars(Column).xbar, Humidity, Sound)
 
                         'minimum number to be counted
                         If ColumnIndex > 0 And SampleIndex > 0 Then
@@ -337,7 +337,7 @@ Namespace Reporting
                                     ' give a pooled SD of sqrt(10 / 3) ≈ 1.83.
                                     Targets(SampleIndex) += XBars(Column).SD * XBars(Column).SD * (ColumnIndex - 1)
                                 End If
-                                Call MathHelper.ClampValue(XBars(Column).SD, Bearing, Twist)
+                                Call MathHelper.WidenRange(XBars(Column).SD, Bearing, Twist)
                                 If SampleIndex > 0 Then
                                     Profile(SampleIndex) += XBars(Column).SD
                                 End If
@@ -439,8 +439,8 @@ Namespace Reporting
                                         ' VarNo, not by its position.
                                         Energy = CDbl(Buffer(Entries(Index1).VarNo))
                                         Envelope(Index1) = Energy
-                                        Call MathHelper.ClampValue(Energy, Damping, Stiffness)
-                                        Call MathHelper.ClampValue(Energy, Heave, Yaw)
+                                        Call MathHelper.WidenRange(Energy, Damping, Stiffness)
+                                        Call MathHelper.WidenRange(Energy, Heave, Yaw)
 
                                         Light += Envelope(Index1)
                                         ColumnIndex = ColumnIndex + 1
@@ -477,8 +477,8 @@ Namespace Reporting
                                     XBars(Column).ErLimits.Lower = -1.7E+308
                                 End If
 
-                                Call MathHelper.ClampValue(XBars(Column).Range, Clearance, Margin)
-                                Call MathHelper.ClampValue(XBars(Column).xbar, Humidity, Sound)
+                                Call MathHelper.WidenRange(XBars(Column).Range, Clearance, Margin)
+                                Call MathHelper.WidenRange(XBars(Column).xbar, Humidity, Sound)
 
                                 'minimum number to be counted
                                 If ColumnIndex > 0 And SampleIndex > 0 Then
@@ -531,7 +531,7 @@ Namespace Reporting
                                         If SampleIndex > 0 Then
                                             Targets(SampleIndex) += XBars(Column).SD * XBars(Column).SD * (ColumnIndex - 1)
                                         End If
-                                        Call MathHelper.ClampValue(XBars(Column).SD, Bearing, Twist)
+                                        Call MathHelper.WidenRange(XBars(Column).SD, Bearing, Twist)
                                         If SampleIndex > 0 Then
                                             Profile(SampleIndex) += XBars(Column).SD
                                         End If
@@ -656,7 +656,7 @@ Namespace Reporting
                         If Not Beta = -1.7E+308 And Not Viscosity = -1.7E+308 Then
                             Threshold = Threshold + 1
                             XBars(Column).Range = Math.Abs(Beta - Viscosity)
-                            Call MathHelper.ClampValue(XBars(Column).Range, Clearance, Margin)
+                            Call MathHelper.WidenRange(XBars(Column).Range, Clearance, Margin)
                             Yield += XBars(Column).Range
                         Else
                             XBars(Column).Range = -1.7E+308

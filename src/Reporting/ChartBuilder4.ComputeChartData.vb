@@ -118,9 +118,9 @@ Partial Friend NotInheritable Class ChartBuilder4
 							QcParams.Count(BinCount) = QcParams.Count(BinCount) + 1
 						End If
 
-						MathHelper.ClampValue(ScaleX, AngleZ, AngleY)
-						MathHelper.ClampValue(XbarItems(QcParams.obscount).xbar, AngleX, DepthRatio)
-						MathHelper.ClampValue(ScaleY, WidthRatio, HeightRatio)
+						MathHelper.WidenRange(ScaleX, AngleZ, AngleY)
+						MathHelper.WidenRange(XbarItems(QcParams.obscount).xbar, AngleX, DepthRatio)
+						MathHelper.WidenRange(ScaleY, WidthRatio, HeightRatio)
 						If QcParams.LabelVar > 0 Then
 							NoteText = CStr(PlotValues(QcParams.LabelVar))
 							If NoteText > "" Then

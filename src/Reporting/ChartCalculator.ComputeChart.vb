@@ -219,8 +219,8 @@ Namespace Reporting
                             If Not VisibleFlags(RowCount) Then
                                 CoefficientA = CDbl(ExtraData(RowCount))
                                 UpperBounds(RowCount) = CoefficientA
-                                MathHelper.ClampValue(CoefficientA, Period, Mass)
-                                MathHelper.ClampValue(CoefficientA, DampingCoefficient, RelaxationFactor)
+                                MathHelper.WidenRange(CoefficientA, Period, Mass)
+                                MathHelper.WidenRange(CoefficientA, DampingCoefficient, RelaxationFactor)
                                 CoefficientD += UpperBounds(RowCount)
                                 ElementCount += 1
                                 Bars(CurrentIndex).RawData(ElementCount) = CoefficientA
@@ -261,8 +261,8 @@ Namespace Reporting
                         End If
 
                         ' These track the smallest and largest range and mean over all bars.
-                        MathHelper.ClampValue(Bars(CurrentIndex).Range, MinBoundBottom, AngleZ)
-                        MathHelper.ClampValue(Bars(CurrentIndex).xbar, CoefficientF, CoefficientE)
+                        MathHelper.WidenRange(Bars(CurrentIndex).Range, MinBoundBottom, AngleZ)
+                        MathHelper.WidenRange(Bars(CurrentIndex).xbar, CoefficientF, CoefficientE)
                         If ElementCount > 0 And LayoutRows > 0 AndAlso ElementCount < Parameters.mincount(LayoutRows) Then
                             Parameters.mincount(LayoutRows) = ElementCount
                         End If
@@ -297,7 +297,7 @@ Namespace Reporting
                             If Bars(CurrentIndex).SD > 0.0# Then
                                 Bars(CurrentIndex).SD = Sqrt(Bars(CurrentIndex).SD / (ElementCount - 1))
                                 If LayoutRows > 0 Then PlotZValues(LayoutRows) += Bars(CurrentIndex).SD * Bars(CurrentIndex).SD * (ElementCount - 1)
-                                MathHelper.ClampValue(Bars(CurrentIndex).SD, WarpingConstant, TorsionalConstant)
+                                MathHelper.WidenRange(Bars(CurrentIndex).SD, WarpingConstant, TorsionalConstant)
                                 If LayoutRows > 0 Then SectionWidths(LayoutRows) += Bars(CurrentIndex).SD
                             End If
                         ElseIf Not VisibleFlags(1) AndAlso LayoutRows > 0 Then
@@ -389,8 +389,8 @@ Namespace Reporting
                                         ' ExtraData.
                                         CoefficientA = CDbl(ExtraData(ValueEntries(RowCount).VarNo))
                                         UpperBounds(RowCount) = CoefficientA
-                                        MathHelper.ClampValue(CoefficientA, Period, Mass)
-                                        MathHelper.ClampValue(CoefficientA, DampingCoefficient, RelaxationFactor)
+                                        MathHelper.WidenRange(CoefficientA, Period, Mass)
+                                        MathHelper.WidenRange(CoefficientA, DampingCoefficient, RelaxationFactor)
                                         CoefficientD += UpperBounds(RowCount)
                                         ElementCount += 1
                                         Bars(CurrentIndex).RawData(ElementCount) = CoefficientA
@@ -427,8 +427,8 @@ Namespace Reporting
                                     Bars(CurrentIndex).ErLimits.Lower = -1.7E+308
                                 End If
 
-                                MathHelper.ClampValue(Bars(CurrentIndex).Range, MinBoundBottom, AngleZ)
-                                MathHelper.ClampValue(Bars(CurrentIndex).xbar, CoefficientF, CoefficientE)
+                                MathHelper.WidenRange(Bars(CurrentIndex).Range, MinBoundBottom, AngleZ)
+                                MathHelper.WidenRange(Bars(CurrentIndex).xbar, CoefficientF, CoefficientE)
                                 If ElementCount > 0 And LayoutRows > 0 AndAlso ElementCount < Parameters.mincount(LayoutRows) Then
                                     Parameters.mincount(LayoutRows) = ElementCount
                                 End If
@@ -460,7 +460,7 @@ Namespace Reporting
                                     If Bars(CurrentIndex).SD > 0.0# Then
                                         Bars(CurrentIndex).SD = Sqrt(Bars(CurrentIndex).SD / (ElementCount - 1))
                                         If LayoutRows > 0 Then PlotZValues(LayoutRows) += Bars(CurrentIndex).SD * Bars(CurrentIndex).SD * (ElementCount - 1)
-                                        MathHelper.ClampValue(Bars(CurrentIndex).SD, WarpingConstant, TorsionalConstant)
+                                        MathHelper.WidenRange(Bars(CurrentIndex).SD, WarpingConstant, TorsionalConstant)
                                         If LayoutRows > 0 Then SectionWidths(LayoutRows) += Bars(CurrentIndex).SD
                                     End If
                                 ElseIf Not ValueEntries(1).IsMissing AndAlso LayoutRows > 0 Then
@@ -576,7 +576,7 @@ Namespace Reporting
                         If YAxisScale <> -1.7E+308 And TransverseStress <> -1.7E+308 Then
                             ExportCount += 1
                             Bars(CurrentIndex).Range = Abs(YAxisScale - TransverseStress)
-                            MathHelper.ClampValue(Bars(CurrentIndex).Range, MinBoundBottom, AngleZ)
+                            MathHelper.WidenRange(Bars(CurrentIndex).Range, MinBoundBottom, AngleZ)
                             Mu += Bars(CurrentIndex).Range
                         Else
                             Bars(CurrentIndex).Range = -1.7E+308

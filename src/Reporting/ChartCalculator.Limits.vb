@@ -102,10 +102,10 @@ Partial Friend NotInheritable Class ChartCalculator
             ' The upper spec counts only when its flag is exactly -1, but any nonzero flag enables
             ' the lower spec.
             If Parameters.UpperSpecFlag = -1 Then
-                MathHelper.ClampValue(Parameters.UpperSpec, CoefficientF, CoefficientE)
+                MathHelper.WidenRange(Parameters.UpperSpec, CoefficientF, CoefficientE)
             End If
             If Parameters.LowerSpecFlag <> 0 Then
-                MathHelper.ClampValue(Parameters.LowerSpec, CoefficientF, CoefficientE)
+                MathHelper.WidenRange(Parameters.LowerSpec, CoefficientF, CoefficientE)
             End If
         End If
         ' If MaxCount is 0, XSigma below becomes infinite, or NaN when the sigma is also 0.

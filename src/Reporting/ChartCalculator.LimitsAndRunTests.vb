@@ -51,8 +51,8 @@ Namespace Reporting
                         Bars(CurrentIndex).XPriLimits.Upper = Parameters.Mean(LayoutRows) + ShearCentre
                         Bars(CurrentIndex).XPriLimits.Lower = Parameters.Mean(LayoutRows) - ShearCentre
 
-                        MathHelper.ClampValue(Bars(CurrentIndex).XPriLimits.Upper, ConvergenceRatio, ToleranceLimit)
-                        MathHelper.ClampValue(Bars(CurrentIndex).XPriLimits.Lower, ConvergenceRatio, ToleranceLimit)
+                        MathHelper.WidenRange(Bars(CurrentIndex).XPriLimits.Upper, ConvergenceRatio, ToleranceLimit)
+                        MathHelper.WidenRange(Bars(CurrentIndex).XPriLimits.Lower, ConvergenceRatio, ToleranceLimit)
                     End If
 
                     If Parameters.SecondaryFlag = 1 Then
@@ -61,8 +61,8 @@ Namespace Reporting
                         Bars(CurrentIndex).XSecLimits.Upper = Parameters.Mean(LayoutRows) + ShearCentre
                         Bars(CurrentIndex).XSecLimits.Lower = Parameters.Mean(LayoutRows) - ShearCentre
 
-                        MathHelper.ClampValue(Bars(CurrentIndex).XSecLimits.Upper, ConvergenceRatio, ToleranceLimit)
-                        MathHelper.ClampValue(Bars(CurrentIndex).XSecLimits.Lower, ConvergenceRatio, ToleranceLimit)
+                        MathHelper.WidenRange(Bars(CurrentIndex).XSecLimits.Upper, ConvergenceRatio, ToleranceLimit)
+                        MathHelper.WidenRange(Bars(CurrentIndex).XSecLimits.Lower, ConvergenceRatio, ToleranceLimit)
                     End If
 
                     If Parameters.RangeChart = 0 Then
@@ -106,8 +106,8 @@ Namespace Reporting
                             Bars(CurrentIndex).Rprilimits.Lower = Parameters.Mean(LayoutRows) - ShearCentre
                         End If
 
-                        MathHelper.ClampValue(Bars(CurrentIndex).Rprilimits.Upper, OuterRadius, CoreRadius)
-                        MathHelper.ClampValue(Bars(CurrentIndex).Rprilimits.Lower, OuterRadius, CoreRadius)
+                        MathHelper.WidenRange(Bars(CurrentIndex).Rprilimits.Upper, OuterRadius, CoreRadius)
+                        MathHelper.WidenRange(Bars(CurrentIndex).Rprilimits.Lower, OuterRadius, CoreRadius)
 
                     End If
 
@@ -123,8 +123,8 @@ Namespace Reporting
                             Bars(CurrentIndex).RSecLimits.Lower = Parameters.Mean(LayoutRows) - ShearCentre
                         End If
 
-                        MathHelper.ClampValue(Bars(CurrentIndex).RSecLimits.Upper, OuterRadius, CoreRadius)
-                        MathHelper.ClampValue(Bars(CurrentIndex).RSecLimits.Lower, OuterRadius, CoreRadius)
+                        MathHelper.WidenRange(Bars(CurrentIndex).RSecLimits.Upper, OuterRadius, CoreRadius)
+                        MathHelper.WidenRange(Bars(CurrentIndex).RSecLimits.Lower, OuterRadius, CoreRadius)
 
                     End If
 

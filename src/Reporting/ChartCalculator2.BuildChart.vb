@@ -124,9 +124,9 @@ Partial Friend NotInheritable Class ChartCalculator2
                                     .nSum(PageIndex) = .nSum(PageIndex) + HeightFactor
                                     .Count(PageIndex) = .Count(PageIndex) + 1
                                 End If
-                                MathHelper.ClampValue(HeightFactor, Margin, Spacing)
-                                MathHelper.ClampValue(Subgroups(.obscount).xbar, Padding, Gap)
-                                MathHelper.ClampValue(WidthFactor, UpperBound, LowerBound)
+                                MathHelper.WidenRange(HeightFactor, Margin, Spacing)
+                                MathHelper.WidenRange(Subgroups(.obscount).xbar, Padding, Gap)
+                                MathHelper.WidenRange(WidthFactor, UpperBound, LowerBound)
 
                                 If (.LabelVar > 0) Then
                                     BreakLabel = CStr(Rows(.LabelVar))

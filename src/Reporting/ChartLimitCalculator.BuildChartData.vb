@@ -174,8 +174,8 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                             _weightA = CDbl(_transformExtras(_seriesCount))
                             _extraValuesB(_seriesCount) = _weightA
                             'obtain min and max of y-axis variable(s)
-                            Call MathHelper.ClampValue(_weightA, _intercept, _slope)
-                            Call MathHelper.ClampValue(_weightA, _transformLimit, _transformStep)
+                            Call MathHelper.WidenRange(_weightA, _intercept, _slope)
+                            Call MathHelper.WidenRange(_weightA, _transformLimit, _transformStep)
                             _weightD += _extraValuesB(_seriesCount)
                             _columnCount = _columnCount + 1
                             Subgroups(SubgroupIndex).RawData(_columnCount) = _weightA
@@ -212,8 +212,8 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                         Subgroups(SubgroupIndex).ErLimits.Upper = -1.7E+308
                         Subgroups(SubgroupIndex).ErLimits.Lower = -1.7E+308
                     End If
-                    Call MathHelper.ClampValue(Subgroups(SubgroupIndex).Range, MinLowerRange, MaxUpperRange)
-                    Call MathHelper.ClampValue(Subgroups(SubgroupIndex).xbar, _plotMin, _plotMax)
+                    Call MathHelper.WidenRange(Subgroups(SubgroupIndex).Range, MinLowerRange, MaxUpperRange)
+                    Call MathHelper.WidenRange(Subgroups(SubgroupIndex).xbar, _plotMin, _plotMax)
                     If _columnCount > 0 And Row > 0 Then
                         If _columnCount < Parameters.mincount(Row) Then
                             Parameters.mincount(Row) = _columnCount
@@ -264,7 +264,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                             ' squared deviations summing to 8, SD = sqrt(8 / 2) = 2.
                             Subgroups(SubgroupIndex).SD = Math.Sqrt(Subgroups(SubgroupIndex).SD / (_columnCount - 1))
                             If Row > 0 Then _plotZs(Row) += Subgroups(SubgroupIndex).SD * Subgroups(SubgroupIndex).SD * (_columnCount - 1)
-                            Call MathHelper.ClampValue(Subgroups(SubgroupIndex).SD, _skewAngle, _rotationAngle)
+                            Call MathHelper.WidenRange(Subgroups(SubgroupIndex).SD, _skewAngle, _rotationAngle)
                             If Row > 0 Then
                                 _tickValues(Row) += Subgroups(SubgroupIndex).SD
                             End If
@@ -364,8 +364,8 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                                     _extraValuesB(_seriesCount) = _weightA
 
                                     'obtain min and max of y-axis variable(s)
-                                    Call MathHelper.ClampValue(_weightA, _intercept, _slope)
-                                    Call MathHelper.ClampValue(_weightA, _transformLimit, _transformStep)
+                                    Call MathHelper.WidenRange(_weightA, _intercept, _slope)
+                                    Call MathHelper.WidenRange(_weightA, _transformLimit, _transformStep)
 
                                     _weightD += _extraValuesB(_seriesCount)
                                     _columnCount = _columnCount + 1
@@ -401,8 +401,8 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                                 Subgroups(SubgroupIndex).ErLimits.Upper = -1.7E+308
                                 Subgroups(SubgroupIndex).ErLimits.Lower = -1.7E+308
                             End If
-                            Call MathHelper.ClampValue(Subgroups(SubgroupIndex).Range, MinLowerRange, MaxUpperRange)
-                            Call MathHelper.ClampValue(Subgroups(SubgroupIndex).xbar, _plotMin, _plotMax)
+                            Call MathHelper.WidenRange(Subgroups(SubgroupIndex).Range, MinLowerRange, MaxUpperRange)
+                            Call MathHelper.WidenRange(Subgroups(SubgroupIndex).xbar, _plotMin, _plotMax)
 
                             If _columnCount > 0 And Row > 0 Then
                                 If _columnCount < Parameters.mincount(Row) Then
@@ -447,7 +447,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                                 If Subgroups(SubgroupIndex).SD > 0.0 Then
                                     Subgroups(SubgroupIndex).SD = Math.Sqrt(Subgroups(SubgroupIndex).SD / (_columnCount - 1))
                                     If Row > 0 Then _plotZs(Row) += Subgroups(SubgroupIndex).SD * Subgroups(SubgroupIndex).SD * (_columnCount - 1)
-                                    Call MathHelper.ClampValue(Subgroups(SubgroupIndex).SD, _skewAngle, _rotationAngle)
+                                    Call MathHelper.WidenRange(Subgroups(SubgroupIndex).SD, _skewAngle, _rotationAngle)
                                     If Row > 0 Then
                                         _tickValues(Row) += Subgroups(SubgroupIndex).SD
                                     End If
@@ -551,7 +551,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                     If _pixelHeight <> -1.7E+308 And _plotGap <> -1.7E+308 Then
                         _gridRows = _gridRows + 1
                         Subgroups(SubgroupIndex).Range = Math.Abs(_pixelHeight - _plotGap)
-                        Call MathHelper.ClampValue(Subgroups(SubgroupIndex).Range, MinLowerRange, MaxUpperRange)
+                        Call MathHelper.WidenRange(Subgroups(SubgroupIndex).Range, MinLowerRange, MaxUpperRange)
                         _decayRate += Subgroups(SubgroupIndex).Range
                     Else
                         Subgroups(SubgroupIndex).Range = -1.7E+308

@@ -182,15 +182,15 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                     LimitOffset = Parameters.PrimaryMult * SigmaFactor
                     Subgroups(SubgroupIndex).XPriLimits.Upper = Parameters.Mean(Row) + LimitOffset
                     Subgroups(SubgroupIndex).XPriLimits.Lower = Parameters.Mean(Row) - LimitOffset
-                    MathHelper.ClampValue(Subgroups(SubgroupIndex).XPriLimits.Upper, ScratchValue, PrimaryLimitLow)
-                    MathHelper.ClampValue(Subgroups(SubgroupIndex).XPriLimits.Lower, ScratchValue, PrimaryLimitLow)
+                    MathHelper.WidenRange(Subgroups(SubgroupIndex).XPriLimits.Upper, ScratchValue, PrimaryLimitLow)
+                    MathHelper.WidenRange(Subgroups(SubgroupIndex).XPriLimits.Lower, ScratchValue, PrimaryLimitLow)
                 End If
                 If Parameters.SecondaryFlag = 1 Then
                     LimitOffset = Parameters.SecondaryMult * SigmaFactor
                     Subgroups(SubgroupIndex).XSecLimits.Upper = Parameters.Mean(Row) + LimitOffset
                     Subgroups(SubgroupIndex).XSecLimits.Lower = Parameters.Mean(Row) - LimitOffset
-                    MathHelper.ClampValue(Subgroups(SubgroupIndex).XSecLimits.Upper, ScratchValue, PrimaryLimitLow)
-                    MathHelper.ClampValue(Subgroups(SubgroupIndex).XSecLimits.Lower, ScratchValue, PrimaryLimitLow)
+                    MathHelper.WidenRange(Subgroups(SubgroupIndex).XSecLimits.Upper, ScratchValue, PrimaryLimitLow)
+                    MathHelper.WidenRange(Subgroups(SubgroupIndex).XSecLimits.Lower, ScratchValue, PrimaryLimitLow)
                 End If
                 ' Mean(Row) is overwritten here with the range or SD center, so the mean limits
                 ' above must be computed first.
@@ -224,8 +224,8 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                     Else
                         Subgroups(SubgroupIndex).Rprilimits.Lower = Parameters.Mean(Row) - LimitOffset
                     End If
-                    MathHelper.ClampValue(Subgroups(SubgroupIndex).Rprilimits.Upper, SecondaryLimitBound, PrimaryLimitBound)
-                    MathHelper.ClampValue(Subgroups(SubgroupIndex).Rprilimits.Lower, SecondaryLimitBound, PrimaryLimitBound)
+                    MathHelper.WidenRange(Subgroups(SubgroupIndex).Rprilimits.Upper, SecondaryLimitBound, PrimaryLimitBound)
+                    MathHelper.WidenRange(Subgroups(SubgroupIndex).Rprilimits.Lower, SecondaryLimitBound, PrimaryLimitBound)
                 End If
                 If Parameters.SecondaryFlag = 1 Then
                     LimitOffset = Parameters.SecondaryMult * SigmaFactor
@@ -235,8 +235,8 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                     Else
                         Subgroups(SubgroupIndex).RSecLimits.Lower = Parameters.Mean(Row) - LimitOffset
                     End If
-                    MathHelper.ClampValue(Subgroups(SubgroupIndex).RSecLimits.Upper, SecondaryLimitBound, PrimaryLimitBound)
-                    MathHelper.ClampValue(Subgroups(SubgroupIndex).RSecLimits.Lower, SecondaryLimitBound, PrimaryLimitBound)
+                    MathHelper.WidenRange(Subgroups(SubgroupIndex).RSecLimits.Upper, SecondaryLimitBound, PrimaryLimitBound)
+                    MathHelper.WidenRange(Subgroups(SubgroupIndex).RSecLimits.Lower, SecondaryLimitBound, PrimaryLimitBound)
                 End If
             End If
         Next SubgroupIndex

@@ -90,10 +90,10 @@ Namespace Reporting
                 ' The upper spec is included only when its flag is exactly -1, while any nonzero
                 ' lower flag includes the lower spec.
                 If Parameters.UpperSpecFlag = -1 Then
-                    MathHelper.ClampValue(Parameters.UpperSpec, _plotMin, _plotMax)
+                    MathHelper.WidenRange(Parameters.UpperSpec, _plotMin, _plotMax)
                 End If
                 If Parameters.LowerSpecFlag <> 0 Then
-                    MathHelper.ClampValue(Parameters.LowerSpec, _plotMin, _plotMax)
+                    MathHelper.WidenRange(Parameters.LowerSpec, _plotMin, _plotMax)
                 End If
             End If
 

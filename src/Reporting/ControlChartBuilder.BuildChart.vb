@@ -202,8 +202,8 @@ Partial Friend NotInheritable Class ControlChartBuilder
 						If Not _isEnabledFlags(_rowCount) Then
 							_gammaFactor = CDbl(_pendingValues(_rowCount))
 							_biasVector(_rowCount) = _gammaFactor
-							MathHelper.ClampValue(_gammaFactor, _creepFactor, _yieldFactor)
-							MathHelper.ClampValue(_gammaFactor, _minStepSize, _maxIterationTolerance)
+							MathHelper.WidenRange(_gammaFactor, _creepFactor, _yieldFactor)
+							MathHelper.WidenRange(_gammaFactor, _minStepSize, _maxIterationTolerance)
 							_alphaFactor += _biasVector(_rowCount)
 							_loadCaseIndex += 1
 							XbarTypes(_chartIndex).RawData(_loadCaseIndex) = _gammaFactor
@@ -246,8 +246,8 @@ Partial Friend NotInheritable Class ControlChartBuilder
 						XbarTypes(_chartIndex).ErLimits.Lower = -1.7E+308
 					End If
 
-					MathHelper.ClampValue(XbarTypes(_chartIndex).Range, ChartMin, ChartMax)
-					MathHelper.ClampValue(XbarTypes(_chartIndex).xbar, _etaFactor, _kappaFactor)
+					MathHelper.WidenRange(XbarTypes(_chartIndex).Range, ChartMin, ChartMax)
+					MathHelper.WidenRange(XbarTypes(_chartIndex).xbar, _etaFactor, _kappaFactor)
 
 					If _loadCaseIndex > 0 And CurrentSubgroup > 0 Then
 						If _loadCaseIndex < Parameters.mincount(CurrentSubgroup) Then Parameters.mincount(CurrentSubgroup) = _loadCaseIndex
@@ -298,7 +298,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
 							' Sample standard deviation with the n-1 divisor.
 							XbarTypes(_chartIndex).SD = Math.Sqrt(XbarTypes(_chartIndex).SD / (_loadCaseIndex - 1))
 							If CurrentSubgroup > 0 Then _midCurve(CurrentSubgroup) += XbarTypes(_chartIndex).SD * XbarTypes(_chartIndex).SD * (_loadCaseIndex - 1)
-							MathHelper.ClampValue(XbarTypes(_chartIndex).SD, _sectionWeight, _sectionRadius)
+							MathHelper.WidenRange(XbarTypes(_chartIndex).SD, _sectionWeight, _sectionRadius)
 							If CurrentSubgroup > 0 Then _sectionAreas(CurrentSubgroup) += XbarTypes(_chartIndex).SD
 						End If
 					ElseIf Not _isEnabledFlags(1) AndAlso CurrentSubgroup > 0 Then
@@ -381,8 +381,8 @@ Partial Friend NotInheritable Class ControlChartBuilder
 								If Not _valueEntries(_rowCount).IsMissing Then
 									_gammaFactor = CDbl(_pendingValues(_valueEntries(_rowCount).VarNo))
 									_biasVector(_rowCount) = _gammaFactor
-									MathHelper.ClampValue(_gammaFactor, _creepFactor, _yieldFactor)
-									MathHelper.ClampValue(_gammaFactor, _minStepSize, _maxIterationTolerance)
+									MathHelper.WidenRange(_gammaFactor, _creepFactor, _yieldFactor)
+									MathHelper.WidenRange(_gammaFactor, _minStepSize, _maxIterationTolerance)
 									_alphaFactor += _biasVector(_rowCount)
 									_loadCaseIndex += 1
 									XbarTypes(_chartIndex).RawData(_loadCaseIndex) = _gammaFactor
@@ -418,8 +418,8 @@ Partial Friend NotInheritable Class ControlChartBuilder
 								XbarTypes(_chartIndex).ErLimits.Lower = -1.7E+308
 							End If
 
-							MathHelper.ClampValue(XbarTypes(_chartIndex).Range, ChartMin, ChartMax)
-							MathHelper.ClampValue(XbarTypes(_chartIndex).xbar, _etaFactor, _kappaFactor)
+							MathHelper.WidenRange(XbarTypes(_chartIndex).Range, ChartMin, ChartMax)
+							MathHelper.WidenRange(XbarTypes(_chartIndex).xbar, _etaFactor, _kappaFactor)
 							If _loadCaseIndex > 0 And CurrentSubgroup > 0 Then
 								If _loadCaseIndex < Parameters.mincount(CurrentSubgroup) Then Parameters.mincount(CurrentSubgroup) = _loadCaseIndex
 							End If
@@ -458,7 +458,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
 								If XbarTypes(_chartIndex).SD > 0.0# Then
 									XbarTypes(_chartIndex).SD = Math.Sqrt(XbarTypes(_chartIndex).SD / (_loadCaseIndex - 1))
 									If CurrentSubgroup > 0 Then _midCurve(CurrentSubgroup) += XbarTypes(_chartIndex).SD * XbarTypes(_chartIndex).SD * (_loadCaseIndex - 1)
-									MathHelper.ClampValue(XbarTypes(_chartIndex).SD, _sectionWeight, _sectionRadius)
+									MathHelper.WidenRange(XbarTypes(_chartIndex).SD, _sectionWeight, _sectionRadius)
 									If CurrentSubgroup > 0 Then _sectionAreas(CurrentSubgroup) += XbarTypes(_chartIndex).SD
 								End If
 							ElseIf Not _valueEntries(1).IsMissing AndAlso CurrentSubgroup > 0 Then
@@ -562,7 +562,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
 					If Not (_staticFactor = -1.7E+308) And Not (_pressureLimit = -1.7E+308) Then
 						_activeCount += 1
 						XbarTypes(_chartIndex).Range = Math.Abs(_staticFactor - _pressureLimit)
-						MathHelper.ClampValue(XbarTypes(_chartIndex).Range, ChartMin, ChartMax)
+						MathHelper.WidenRange(XbarTypes(_chartIndex).Range, ChartMin, ChartMax)
 						_cutoffLoad += XbarTypes(_chartIndex).Range
 					Else
 						XbarTypes(_chartIndex).Range = -1.7E+308

@@ -109,10 +109,10 @@ Partial Friend NotInheritable Class ControlChartBuilder
         ' any nonzero flag.
         If Parameters.showspecs = 1 Then
             If Parameters.UpperSpecFlag = -1 Then
-                MathHelper.ClampValue(Parameters.UpperSpec, _etaFactor, _kappaFactor)
+                MathHelper.WidenRange(Parameters.UpperSpec, _etaFactor, _kappaFactor)
             End If
             If Parameters.LowerSpecFlag <> 0 Then
-                MathHelper.ClampValue(Parameters.LowerSpec, _etaFactor, _kappaFactor)
+                MathHelper.WidenRange(Parameters.LowerSpec, _etaFactor, _kappaFactor)
             End If
         End If
         ' Computed once for all subgroups. With MaxCount zero every XSigma becomes infinite or

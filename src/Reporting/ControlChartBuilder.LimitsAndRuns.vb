@@ -15,7 +15,7 @@ Namespace Reporting
             Exit Sub
          End If
          ' These running bounds start near opposite ends of the Double range, and every limit
-         ' below is passed to ClampValue with them.
+         ' below is passed to WidenRange with them.
          _relaxationFactor = -1.7E+308                              'Upper Sec X lims
          _stepSize = -_relaxationFactor
          _bearingCapacity = -1.7E+308                            'Upper RChart lims
@@ -48,15 +48,15 @@ Namespace Reporting
                _edgeLoad = Parameters.PrimaryMult * _peakValue
                XbarTypes(_chartIndex).XPriLimits.Upper = Parameters.Mean(CurrentSubgroup) + _edgeLoad
                XbarTypes(_chartIndex).XPriLimits.Lower = Parameters.Mean(CurrentSubgroup) - _edgeLoad
-               MathHelper.ClampValue(XbarTypes(_chartIndex).XPriLimits.Upper, _stepSize, _relaxationFactor)
-               MathHelper.ClampValue(XbarTypes(_chartIndex).XPriLimits.Lower, _stepSize, _relaxationFactor)
+               MathHelper.WidenRange(XbarTypes(_chartIndex).XPriLimits.Upper, _stepSize, _relaxationFactor)
+               MathHelper.WidenRange(XbarTypes(_chartIndex).XPriLimits.Lower, _stepSize, _relaxationFactor)
             End If
             If (Parameters.SecondaryFlag = 1) Then
                _edgeLoad = Parameters.SecondaryMult * _peakValue
                XbarTypes(_chartIndex).XSecLimits.Upper = Parameters.Mean(CurrentSubgroup) + _edgeLoad
                XbarTypes(_chartIndex).XSecLimits.Lower = Parameters.Mean(CurrentSubgroup) - _edgeLoad
-               MathHelper.ClampValue(XbarTypes(_chartIndex).XSecLimits.Upper, _stepSize, _relaxationFactor)
-               MathHelper.ClampValue(XbarTypes(_chartIndex).XSecLimits.Lower, _stepSize, _relaxationFactor)
+               MathHelper.WidenRange(XbarTypes(_chartIndex).XSecLimits.Upper, _stepSize, _relaxationFactor)
+               MathHelper.WidenRange(XbarTypes(_chartIndex).XSecLimits.Lower, _stepSize, _relaxationFactor)
             End If
 
             If (Parameters.RangeChart = 0) Then
@@ -88,8 +88,8 @@ Namespace Reporting
                Else
                   XbarTypes(_chartIndex).Rprilimits.Lower = Parameters.Mean(CurrentSubgroup) - _edgeLoad
                End If
-               MathHelper.ClampValue(XbarTypes(_chartIndex).Rprilimits.Upper, _rLowerExtreme, _bearingCapacity)
-               MathHelper.ClampValue(XbarTypes(_chartIndex).Rprilimits.Lower, _rLowerExtreme, _bearingCapacity)
+               MathHelper.WidenRange(XbarTypes(_chartIndex).Rprilimits.Upper, _rLowerExtreme, _bearingCapacity)
+               MathHelper.WidenRange(XbarTypes(_chartIndex).Rprilimits.Lower, _rLowerExtreme, _bearingCapacity)
             End If
             If (Parameters.SecondaryFlag = 1) Then
                _edgeLoad = Parameters.SecondaryMult * _peakValue
@@ -99,8 +99,8 @@ Namespace Reporting
                Else
                   XbarTypes(_chartIndex).RSecLimits.Lower = Parameters.Mean(CurrentSubgroup) - _edgeLoad
                End If
-               MathHelper.ClampValue(XbarTypes(_chartIndex).RSecLimits.Upper, _rLowerExtreme, _bearingCapacity)
-               MathHelper.ClampValue(XbarTypes(_chartIndex).RSecLimits.Lower, _rLowerExtreme, _bearingCapacity)
+               MathHelper.WidenRange(XbarTypes(_chartIndex).RSecLimits.Upper, _rLowerExtreme, _bearingCapacity)
+               MathHelper.WidenRange(XbarTypes(_chartIndex).RSecLimits.Lower, _rLowerExtreme, _bearingCapacity)
             End If
          Next _chartIndex
          ProgressReporter.DoEvents()

@@ -117,12 +117,12 @@ Partial Friend NotInheritable Class ControlChartBuilder2
         If _chartParams.showspecs = 1 Then
             If _chartParams.UpperSpecFlag = -1 Then
                 ' Plot Upper Spec Limit
-                MathHelper.ClampValue(_chartParams.UpperSpec, Fall, Rise)
+                MathHelper.WidenRange(_chartParams.UpperSpec, Fall, Rise)
             End If
 
             If _chartParams.LowerSpecFlag <> 0 Then
                 ' Plot Lower Spec Limit
-                MathHelper.ClampValue(_chartParams.LowerSpec, Fall, Rise)
+                MathHelper.WidenRange(_chartParams.LowerSpec, Fall, Rise)
             End If
         End If
 

@@ -45,15 +45,15 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 					Pulse = _chartParams.PrimaryMult * Kurtosis
 					XbarTypes(TrialCount).XPriLimits.Upper = _chartParams.Mean(Phase) + Pulse
 					XbarTypes(TrialCount).XPriLimits.Lower = _chartParams.Mean(Phase) - Pulse
-					MathHelper.ClampValue(XbarTypes(TrialCount).XPriLimits.Upper, Clearance, Reserve)
-					MathHelper.ClampValue(XbarTypes(TrialCount).XPriLimits.Lower, Clearance, Reserve)
+					MathHelper.WidenRange(XbarTypes(TrialCount).XPriLimits.Upper, Clearance, Reserve)
+					MathHelper.WidenRange(XbarTypes(TrialCount).XPriLimits.Lower, Clearance, Reserve)
 				End If
 				If _chartParams.SecondaryFlag = 1 Then
 					Pulse = _chartParams.SecondaryMult * Kurtosis
 					XbarTypes(TrialCount).XSecLimits.Upper = _chartParams.Mean(Phase) + Pulse
 					XbarTypes(TrialCount).XSecLimits.Lower = _chartParams.Mean(Phase) - Pulse
-					MathHelper.ClampValue(XbarTypes(TrialCount).XSecLimits.Upper, Clearance, Reserve)
-					MathHelper.ClampValue(XbarTypes(TrialCount).XSecLimits.Lower, Clearance, Reserve)
+					MathHelper.WidenRange(XbarTypes(TrialCount).XSecLimits.Upper, Clearance, Reserve)
+					MathHelper.WidenRange(XbarTypes(TrialCount).XSecLimits.Lower, Clearance, Reserve)
 				End If
 
 				If _chartParams.RangeChart = 0 Then ''Xbar-S
@@ -91,8 +91,8 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 					Else
 						XbarTypes(TrialCount).Rprilimits.Lower = _chartParams.Mean(Phase) - Pulse
 					End If
-					MathHelper.ClampValue(XbarTypes(TrialCount).Rprilimits.Upper, UpperLimit, Floor)
-					MathHelper.ClampValue(XbarTypes(TrialCount).Rprilimits.Lower, UpperLimit, Floor)
+					MathHelper.WidenRange(XbarTypes(TrialCount).Rprilimits.Upper, UpperLimit, Floor)
+					MathHelper.WidenRange(XbarTypes(TrialCount).Rprilimits.Lower, UpperLimit, Floor)
 				End If
 				If _chartParams.SecondaryFlag = 1 Then
 					Pulse = _chartParams.SecondaryMult * Kurtosis
@@ -102,8 +102,8 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 					Else
 						XbarTypes(TrialCount).RSecLimits.Lower = _chartParams.Mean(Phase) - Pulse
 					End If
-					MathHelper.ClampValue(XbarTypes(TrialCount).RSecLimits.Upper, UpperLimit, Floor)
-					MathHelper.ClampValue(XbarTypes(TrialCount).RSecLimits.Lower, UpperLimit, Floor)
+					MathHelper.WidenRange(XbarTypes(TrialCount).RSecLimits.Upper, UpperLimit, Floor)
+					MathHelper.WidenRange(XbarTypes(TrialCount).RSecLimits.Lower, UpperLimit, Floor)
 				End If
 			End If
 		Next TrialCount

@@ -208,8 +208,8 @@ Partial Friend NotInheritable Class ControlChartBuilder2
                             If Not Flags(PageNumber) Then
                                 Peak = Results(PageNumber)
                                 Moments(PageNumber) = Peak
-                                MathHelper.ClampValue(Peak, Rho, Omega)
-                                MathHelper.ClampValue(Peak, Excess, Headroom)
+                                MathHelper.WidenRange(Peak, Rho, Omega)
+                                MathHelper.WidenRange(Peak, Excess, Headroom)
                                 Undershoot = Undershoot + Moments(PageNumber)
                                 ColumnCount = ColumnCount + 1
                                 .RawData(ColumnCount) = Peak
@@ -249,8 +249,8 @@ Partial Friend NotInheritable Class ControlChartBuilder2
                         XbarTypes(TrialCount).ErLimits.Upper = -1.7E+308
                         XbarTypes(TrialCount).ErLimits.Lower = -1.7E+308
                     End If
-                    MathHelper.ClampValue(XbarTypes(TrialCount).Range, Shift, Scale)
-                    MathHelper.ClampValue(XbarTypes(TrialCount).xbar, Fall, Rise)
+                    MathHelper.WidenRange(XbarTypes(TrialCount).Range, Shift, Scale)
+                    MathHelper.WidenRange(XbarTypes(TrialCount).xbar, Fall, Rise)
 
                     If ColumnCount > 0 And Phase > 0 Then
                         If ColumnCount < _chartParams.mincount(Phase) Then _chartParams.mincount(Phase) = ColumnCount
@@ -290,7 +290,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
                             If Phase > 0 Then
                                 Buffer3(Phase) = Buffer3(Phase) + XbarTypes(TrialCount).SD * XbarTypes(TrialCount).SD * (ColumnCount - 1)
                             End If
-                            MathHelper.ClampValue(XbarTypes(TrialCount).SD, Damping, Baseline)
+                            MathHelper.WidenRange(XbarTypes(TrialCount).SD, Damping, Baseline)
                             If Phase > 0 Then Spacings(Phase) = Spacings(Phase) + XbarTypes(TrialCount).SD
                         End If
                     Else
@@ -384,8 +384,8 @@ Partial Friend NotInheritable Class ControlChartBuilder2
                                         ' record.
                                         Peak = Results(ValueEntries(PageNumber).VarNo)
                                         Moments(PageNumber) = Peak
-                                        MathHelper.ClampValue(Peak, Rho, Omega)
-                                        MathHelper.ClampValue(Peak, Excess, Headroom)
+                                        MathHelper.WidenRange(Peak, Rho, Omega)
+                                        MathHelper.WidenRange(Peak, Excess, Headroom)
                                         Undershoot = Undershoot + Moments(PageNumber)
                                         ColumnCount = ColumnCount + 1
                                         .RawData(ColumnCount) = Peak
@@ -421,8 +421,8 @@ Partial Friend NotInheritable Class ControlChartBuilder2
                                 XbarTypes(TrialCount).ErLimits.Lower = -1.7E+308
                             End If
 
-                            MathHelper.ClampValue(XbarTypes(TrialCount).Range, Shift, Scale)
-                            MathHelper.ClampValue(XbarTypes(TrialCount).xbar, Fall, Rise)
+                            MathHelper.WidenRange(XbarTypes(TrialCount).Range, Shift, Scale)
+                            MathHelper.WidenRange(XbarTypes(TrialCount).xbar, Fall, Rise)
                             If ColumnCount > 0 And Phase > 0 Then
                                 If ColumnCount < _chartParams.mincount(Phase) Then _chartParams.mincount(Phase) = ColumnCount
                             End If
@@ -457,7 +457,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
                                     If Phase > 0 Then
                                         Buffer3(Phase) = Buffer3(Phase) + XbarTypes(TrialCount).SD * XbarTypes(TrialCount).SD * (ColumnCount - 1)
                                     End If
-                                    MathHelper.ClampValue(XbarTypes(TrialCount).SD, Damping, Baseline)
+                                    MathHelper.WidenRange(XbarTypes(TrialCount).SD, Damping, Baseline)
                                     If Phase > 0 Then Spacings(Phase) = Spacings(Phase) + XbarTypes(TrialCount).SD
                                 End If
                             Else
@@ -575,7 +575,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
                         If ScaleY <> -1.7E+308 And Amplitude <> -1.7E+308 Then
                             Iterations = Iterations + 1
                             XbarTypes(TrialCount).Range = Abs(ScaleY - Amplitude)
-                            MathHelper.ClampValue(XbarTypes(TrialCount).Range, Shift, Scale)
+                            MathHelper.WidenRange(XbarTypes(TrialCount).Range, Shift, Scale)
                             Residual = Residual + XbarTypes(TrialCount).Range
                         Else
                             XbarTypes(TrialCount).Range = -1.7E+308

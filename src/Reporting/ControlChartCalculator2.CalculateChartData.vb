@@ -206,8 +206,8 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                   If _flagArray(_rawDataIndex) = False Then
                      _minValue = CDbl(_blockLabels(_rawDataIndex))
                      _blockForces(_rawDataIndex) = _minValue
-                     MathHelper.ClampValue(_minValue, _endStation, _startStation)
-                     MathHelper.ClampValue(_minValue, _blockSigma, _blockMean)
+                     MathHelper.WidenRange(_minValue, _endStation, _startStation)
+                     MathHelper.WidenRange(_minValue, _blockSigma, _blockMean)
                      _offsetValue += _blockForces(_rawDataIndex)
                      _columnCount += 1
                      _xbarPoints(_currentIndex).RawData(_columnCount) = _minValue
@@ -216,7 +216,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                _xbarPoints(_currentIndex).NumRawData = _columnCount
                ReDim Preserve _xbarPoints(_currentIndex).RawData(_columnCount)
                ' Range is read as _blockMean minus _blockSigma after every present reading has
-               ' gone through ClampValue. Both fields start at opposite extremes for each row.
+               ' gone through WidenRange. Both fields start at opposite extremes for each row.
                ' Readings 4, 5, 9 give a range of 5.
                _xbarPoints(_currentIndex).Range = _blockMean - _blockSigma
                ' Only rows inside a calc segment (positive Segment) add to the per-segment totals.
@@ -249,8 +249,8 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                   _xbarPoints(_currentIndex).ErLimits.Upper = -1.7E+308
                   _xbarPoints(_currentIndex).ErLimits.Lower = -1.7E+308
                End If
-               Call MathHelper.ClampValue(_xbarPoints(_currentIndex).Range, _minLower, _maxUpper)
-               Call MathHelper.ClampValue(_xbarPoints(_currentIndex).xbar, _angleValue, _ratioValue)
+               Call MathHelper.WidenRange(_xbarPoints(_currentIndex).Range, _minLower, _maxUpper)
+               Call MathHelper.WidenRange(_xbarPoints(_currentIndex).xbar, _angleValue, _ratioValue)
                If _columnCount > 0 And _currentSubgroup > 0 Then
                   If _columnCount < _chartParams.mincount(_currentSubgroup) Then _chartParams.mincount(_currentSubgroup) = _columnCount
                End If
@@ -288,7 +288,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                   If _xbarPoints(_currentIndex).SD > 0.0 Then
                      _xbarPoints(_currentIndex).SD = Math.Sqrt(_xbarPoints(_currentIndex).SD / (_columnCount - 1))
                      If _currentSubgroup > 0 Then _scatterZs(_currentSubgroup) += _xbarPoints(_currentIndex).SD * _xbarPoints(_currentIndex).SD * (_columnCount - 1)
-                     Call MathHelper.ClampValue(_xbarPoints(_currentIndex).SD, _troughValue, _peakValue)
+                     Call MathHelper.WidenRange(_xbarPoints(_currentIndex).SD, _troughValue, _peakValue)
                      If _currentSubgroup > 0 Then _gridPositions(_currentSubgroup) += _xbarPoints(_currentIndex).SD
                   End If
                ElseIf _flagArray(1) = False AndAlso _currentSubgroup > 0 Then
@@ -391,8 +391,8 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                            ' VarNo maps the reading position to its column in the record.
                            _minValue = CDbl(_blockLabels(_primaryValues(_rawDataIndex).VarNo))
                            _blockForces(_rawDataIndex) = _minValue
-                           MathHelper.ClampValue(_minValue, _endStation, _startStation)
-                           MathHelper.ClampValue(_minValue, _blockSigma, _blockMean)
+                           MathHelper.WidenRange(_minValue, _endStation, _startStation)
+                           MathHelper.WidenRange(_minValue, _blockSigma, _blockMean)
                            _offsetValue += _blockForces(_rawDataIndex)
                            _columnCount += 1
                            _xbarPoints(_currentIndex).RawData(_columnCount) = _minValue
@@ -425,8 +425,8 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                         _xbarPoints(_currentIndex).ErLimits.Upper = -1.7E+308
                         _xbarPoints(_currentIndex).ErLimits.Lower = -1.7E+308
                      End If
-                     Call MathHelper.ClampValue(_xbarPoints(_currentIndex).Range, _minLower, _maxUpper)
-                     Call MathHelper.ClampValue(_xbarPoints(_currentIndex).xbar, _angleValue, _ratioValue)
+                     Call MathHelper.WidenRange(_xbarPoints(_currentIndex).Range, _minLower, _maxUpper)
+                     Call MathHelper.WidenRange(_xbarPoints(_currentIndex).xbar, _angleValue, _ratioValue)
                      If _columnCount > 0 And _currentSubgroup > 0 Then
                         If _columnCount < _chartParams.mincount(_currentSubgroup) Then _chartParams.mincount(_currentSubgroup) = _columnCount
                      End If
@@ -455,7 +455,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                         If _xbarPoints(_currentIndex).SD > 0.0 Then
                            _xbarPoints(_currentIndex).SD = Math.Sqrt(_xbarPoints(_currentIndex).SD / (_columnCount - 1))
                            If _currentSubgroup > 0 Then _scatterZs(_currentSubgroup) += _xbarPoints(_currentIndex).SD * _xbarPoints(_currentIndex).SD * (_columnCount - 1)
-                           Call MathHelper.ClampValue(_xbarPoints(_currentIndex).SD, _troughValue, _peakValue)
+                           Call MathHelper.WidenRange(_xbarPoints(_currentIndex).SD, _troughValue, _peakValue)
                            If _currentSubgroup > 0 Then _gridPositions(_currentSubgroup) += _xbarPoints(_currentIndex).SD
                         End If
                      ElseIf _primaryValues(1).IsMissing = False AndAlso _currentSubgroup > 0 Then
@@ -538,7 +538,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                If Not (_plotMaxX = -1.7E+308) And Not (_levelValue = -1.7E+308) Then
                   _iterationCount += 1
                   _xbarPoints(_currentIndex).Range = Math.Abs(_plotMaxX - _levelValue)
-                  Call MathHelper.ClampValue(_xbarPoints(_currentIndex).Range, _minLower, _maxUpper)
+                  Call MathHelper.WidenRange(_xbarPoints(_currentIndex).Range, _minLower, _maxUpper)
                   _scaleFactor += _xbarPoints(_currentIndex).Range
                Else
                   _xbarPoints(_currentIndex).Range = -1.7E+308

@@ -76,8 +76,8 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                             ' stored negated so it plots below zero.
                             _xbarPoints(_currentIndex).Cusum.Upper = _scatterTop             'fill cusum
                             _xbarPoints(_currentIndex).Cusum.Lower = -_lowerCusumSum             'fill cusum
-                            MathHelper.ClampValue(_scatterTop, _lowerCusumBound, _shearAreaY)
-                            MathHelper.ClampValue(-_lowerCusumSum, _lowerCusumBound, _shearAreaY)
+                            MathHelper.WidenRange(_scatterTop, _lowerCusumBound, _shearAreaY)
+                            MathHelper.WidenRange(-_lowerCusumSum, _lowerCusumBound, _shearAreaY)
                             If (_scatterTop > _chartParams.CusumH) Then  'does the cusum exceed the control limit(cusum > MaxH) 
                                 ' Restart mode 0 resets to zero and mode 1 to the H/2 head start.
                                 ' Any other value keeps the accumulated sum.
@@ -179,16 +179,16 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                     _limitWidth = _chartParams.PrimaryMult * _scatterScale
                     _xbarPoints(_currentIndex).XPriLimits.Upper = _chartParams.Mean(_currentSubgroup) + _limitWidth
                     _xbarPoints(_currentIndex).XPriLimits.Lower = _chartParams.Mean(_currentSubgroup) - _limitWidth
-                    MathHelper.ClampValue(_xbarPoints(_currentIndex).XPriLimits.Upper, _blockMax, _blockMin)
-                    MathHelper.ClampValue(_xbarPoints(_currentIndex).XPriLimits.Lower, _blockMax, _blockMin)
+                    MathHelper.WidenRange(_xbarPoints(_currentIndex).XPriLimits.Upper, _blockMax, _blockMin)
+                    MathHelper.WidenRange(_xbarPoints(_currentIndex).XPriLimits.Lower, _blockMax, _blockMin)
                 End If
 
                 If (_chartParams.SecondaryFlag = 1) Then
                     _limitWidth = _chartParams.SecondaryMult * _scatterScale
                     _xbarPoints(_currentIndex).XSecLimits.Upper = _chartParams.Mean(_currentSubgroup) + _limitWidth
                     _xbarPoints(_currentIndex).XSecLimits.Lower = _chartParams.Mean(_currentSubgroup) - _limitWidth
-                    MathHelper.ClampValue(_xbarPoints(_currentIndex).XSecLimits.Upper, _blockMax, _blockMin)
-                    MathHelper.ClampValue(_xbarPoints(_currentIndex).XSecLimits.Lower, _blockMax, _blockMin)
+                    MathHelper.WidenRange(_xbarPoints(_currentIndex).XSecLimits.Upper, _blockMax, _blockMin)
+                    MathHelper.WidenRange(_xbarPoints(_currentIndex).XSecLimits.Lower, _blockMax, _blockMin)
                 End If
 
 
@@ -228,8 +228,8 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                     Else
                         _xbarPoints(_currentIndex).Rprilimits.Lower = _chartParams.Mean(_currentSubgroup) - _limitWidth
                     End If
-                    MathHelper.ClampValue(_xbarPoints(_currentIndex).Rprilimits.Upper, _eigenValueMax, _eigenValueMin)
-                    MathHelper.ClampValue(_xbarPoints(_currentIndex).Rprilimits.Lower, _eigenValueMax, _eigenValueMin)
+                    MathHelper.WidenRange(_xbarPoints(_currentIndex).Rprilimits.Upper, _eigenValueMax, _eigenValueMin)
+                    MathHelper.WidenRange(_xbarPoints(_currentIndex).Rprilimits.Lower, _eigenValueMax, _eigenValueMin)
                 End If
 
                 If (_chartParams.SecondaryFlag = 1) Then
@@ -240,8 +240,8 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                     Else
                         _xbarPoints(_currentIndex).RSecLimits.Lower = _chartParams.Mean(_currentSubgroup) - _limitWidth
                     End If
-                    MathHelper.ClampValue(_xbarPoints(_currentIndex).RSecLimits.Upper, _eigenValueMax, _eigenValueMin)
-                    MathHelper.ClampValue(_xbarPoints(_currentIndex).RSecLimits.Lower, _eigenValueMax, _eigenValueMin)
+                    MathHelper.WidenRange(_xbarPoints(_currentIndex).RSecLimits.Upper, _eigenValueMax, _eigenValueMin)
+                    MathHelper.WidenRange(_xbarPoints(_currentIndex).RSecLimits.Lower, _eigenValueMax, _eigenValueMin)
                 End If
 
             End If

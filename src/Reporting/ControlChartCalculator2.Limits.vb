@@ -152,13 +152,13 @@ Partial Friend NotInheritable Class ControlChartCalculator2
     ''' _ratioValue (highest) to cover every band.
     ''' </summary>
     Private Sub ComputeSigmaBands()
-        ' Spec limits are passed to ClampValue before any subgroup widens the axis extremes.
+        ' Spec limits are passed to WidenRange before any subgroup widens the axis extremes.
         If _chartParams.showspecs = 1 Then
             If _chartParams.UpperSpecFlag = True Then
-                MathHelper.ClampValue(_chartParams.UpperSpec, _angleValue, _ratioValue)
+                MathHelper.WidenRange(_chartParams.UpperSpec, _angleValue, _ratioValue)
             End If
             If _chartParams.LowerSpecFlag Then
-                MathHelper.ClampValue(_chartParams.LowerSpec, _angleValue, _ratioValue)
+                MathHelper.WidenRange(_chartParams.LowerSpec, _angleValue, _ratioValue)
             End If
         End If
 

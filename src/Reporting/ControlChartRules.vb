@@ -225,7 +225,7 @@ Module ControlChartRules
             Else
                xbars(row).Ewmaxbar = xbars(row).xbar * parms.Ewma + (1 - parms.Ewma) * parms.yLastHold
             End If
-            Call MathHelper.ClampValue(xbars(row).Ewmaxbar, parms.xewmamin, parms.xewmamax)
+            Call MathHelper.WidenRange(xbars(row).Ewmaxbar, parms.xewmamin, parms.xewmamax)
             ' Newma is raised before the limit is computed, so the first point uses exponent 4.
             ' With Ewma 0.2 that gives 1 - 0.8^4 = 0.5904 under the square root, times EwmaFactor.
             parms.Newma = parms.Newma + 1
@@ -234,8 +234,8 @@ Module ControlChartRules
             parms.EwmaAdjustment = parms.EwmaAdjustment * sigma * parms.PrimaryMult
             xbars(row).ExLimits.Lower = center - parms.EwmaAdjustment
             xbars(row).ExLimits.Upper = center + parms.EwmaAdjustment
-            Call MathHelper.ClampValue(xbars(row).ExLimits.Upper, parms.xewmamin, parms.xewmamax)
-            Call MathHelper.ClampValue(xbars(row).ExLimits.Lower, parms.xewmamin, parms.xewmamax)
+            Call MathHelper.WidenRange(xbars(row).ExLimits.Upper, parms.xewmamin, parms.xewmamax)
+            Call MathHelper.WidenRange(xbars(row).ExLimits.Lower, parms.xewmamin, parms.xewmamax)
             parms.yLastHold = xbars(row).Ewmaxbar
          End If
          'Test 2.2 	 moving average
@@ -270,7 +270,7 @@ Module ControlChartRules
             ' maCount is above 0.
             If maCount > 0 Then
                xbars(row).MA = maSum / maCount
-               Call MathHelper.ClampValue(xbars(row).MA, parms.MAmin, parms.MAmax)
+               Call MathHelper.WidenRange(xbars(row).MA, parms.MAmin, parms.MAmax)
                parms.Nma = parms.Nma + 1
                'load the limits ONLY if the average has two or more
                'averaging values. not necessary to test explicitly
@@ -282,8 +282,8 @@ Module ControlChartRules
                'don't need to test for negative values - can't exist
                'in xbar charts - only rbar charts.
                xbars(row).MaLimits.Upper = center + limitWidth
-               Call MathHelper.ClampValue(xbars(row).MaLimits.Upper, parms.MAmin, parms.MAmax)
-               Call MathHelper.ClampValue(xbars(row).MaLimits.Lower, parms.MAmin, parms.MAmax)
+               Call MathHelper.WidenRange(xbars(row).MaLimits.Upper, parms.MAmin, parms.MAmax)
+               Call MathHelper.WidenRange(xbars(row).MaLimits.Lower, parms.MAmin, parms.MAmax)
             End If
          End If
       Else 'Range Chart
@@ -309,7 +309,7 @@ Module ControlChartRules
                Else
                   xbars(row).EwmaRbar = value * parms.Ewma + (1 - parms.Ewma) * parms.yLastHold
                End If
-               Call MathHelper.ClampValue(xbars(row).EwmaRbar, parms.REWMAmin, parms.REWMAmax)
+               Call MathHelper.WidenRange(xbars(row).EwmaRbar, parms.REWMAmin, parms.REWMAmax)
                parms.EwmaAdjustment = Math.Sqrt(parms.EwmaFactor * _
                   (1 - (1 - parms.Ewma) ^ (2 * parms.NewmaR + 2)))
                parms.EwmaAdjustment = parms.EwmaAdjustment * sigma * parms.PrimaryMult
@@ -318,8 +318,8 @@ Module ControlChartRules
                ' before clamping.
                If xbars(row).ErLimits.Lower < 0 Then xbars(row).ErLimits.Lower = 0
                xbars(row).ErLimits.Upper = center + parms.EwmaAdjustment
-               Call MathHelper.ClampValue(xbars(row).ErLimits.Upper, parms.REWMAmin, parms.REWMAmax)
-               Call MathHelper.ClampValue(xbars(row).ErLimits.Lower, parms.REWMAmin, parms.REWMAmax)
+               Call MathHelper.WidenRange(xbars(row).ErLimits.Upper, parms.REWMAmin, parms.REWMAmax)
+               Call MathHelper.WidenRange(xbars(row).ErLimits.Lower, parms.REWMAmin, parms.REWMAmax)
                parms.yLastHold = xbars(row).EwmaRbar
             End If
          End If

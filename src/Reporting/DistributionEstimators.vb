@@ -685,7 +685,7 @@ Module DistributionEstimators
         scaled = highIndex - lowIndex + 1
         ' The tolerance term applies only when scaled is zero, because Sign is then 0; otherwise
         ' it adds nothing.
-        scaled = 10 * MathHelper.RoundValue(Math.Abs(scaled) + (1 - Math.Abs(Math.Sign(scaled))) * tolerance)
+        scaled = 10 * MathHelper.CommonLog(Math.Abs(scaled) + (1 - Math.Abs(Math.Sign(scaled))) * tolerance)
         lineLimit = CInt(TruncateWithTolerance(scaled, tolerance))
         ' At most 20 stem rows, so the 200 rows leave ample room for the header, outlier and unit
         ' rows.
@@ -699,7 +699,7 @@ Module DistributionEstimators
             lineCount = lineCount + 3
             rows(lineCount).Depth = StringTable.GetString(1336712)
         Else
-            scaled = MathHelper.RoundValue(Math.Abs(rawStep) + (1 - Math.Abs(Math.Sign(rawStep))) * tolerance)
+            scaled = MathHelper.CommonLog(Math.Abs(rawStep) + (1 - Math.Abs(Math.Sign(rawStep))) * tolerance)
             exponent = CInt(Int(scaled + tolerance))
             unit = 10 ^ exponent
             stepMultiple = rawStep / unit

@@ -57,7 +57,7 @@ Module FormLayout
 
                 Dim I As Integer
                 For I = 2 To 18 Step 2
-                    controls(I) = builder.BuildPlainControl(_ButtonType.TextBoxSingleVar_5, StringTable.GetString(634538) & MathHelper.RoundValue(I / 2) & StringTable.GetString(634583), StringTable.GetString(575152), 1377, 0, 0, 0, "", 0, 0, 0)
+                    controls(I) = builder.BuildPlainControl(_ButtonType.TextBoxSingleVar_5, StringTable.GetString(634538) & MathHelper.CommonLog(I / 2) & StringTable.GetString(634583), StringTable.GetString(575152), 1377, 0, 0, 0, "", 0, 0, 0)
                     builder.EndScan()
                     controls(I + 1) = builder.BuildButton(_ButtonType.Combo_4, StringTable.GetString(634592), "", 561, 1378, Right, Top, 0, "", 0, 0, 0)
                     builder.BeginScan()
@@ -83,10 +83,10 @@ Module FormLayout
                     ' Only the first row passes string 574821 as the second text; every other row
                     ' passes 575152.
                     If I = 25 Then
-                        controls(I) = builder.BuildPlainControl(_ButtonType.TextBoxSingleVar_5, StringTable.GetString(634797) & MathHelper.RoundValue(1 + (I - 24) / 3) & StringTable.GetString(634583), StringTable.GetString(574821), 1380, 0, 0, 0, "", 0, 0, 0)
+                        controls(I) = builder.BuildPlainControl(_ButtonType.TextBoxSingleVar_5, StringTable.GetString(634797) & MathHelper.CommonLog(1 + (I - 24) / 3) & StringTable.GetString(634583), StringTable.GetString(574821), 1380, 0, 0, 0, "", 0, 0, 0)
                         builder.EndScan()
                     Else
-                        controls(I) = builder.BuildPlainControl(_ButtonType.TextBoxSingleVar_5, StringTable.GetString(634797) & MathHelper.RoundValue(1 + (I - 24) / 3) & StringTable.GetString(634583), StringTable.GetString(575152), 1380, 0, 0, 0, "", 0, 0, 0)
+                        controls(I) = builder.BuildPlainControl(_ButtonType.TextBoxSingleVar_5, StringTable.GetString(634797) & MathHelper.CommonLog(1 + (I - 24) / 3) & StringTable.GetString(634583), StringTable.GetString(575152), 1380, 0, 0, 0, "", 0, 0, 0)
                         builder.EndScan()
                     End If
                     controls(I + 1) = builder.BuildButton(_ButtonType.Combo_4, StringTable.GetString(634844), StringTable.GetString(28070), 562, 1381, Right, Top, 0, "", 0, 0, 0)

@@ -384,13 +384,13 @@ Module LifeTableCalculator
                 ReportWriter3.ComputeHazardLimits(kmData.CL_Type, kmData.ZAlpha, cells(groupIndex, timeIndex).LambdaHatK)
                 ' Values and limits are clamped to the same ranges the plot builders use as Y and
                 ' CL ranges.
-                MathHelper.ClampValue(cells(groupIndex, timeIndex).LambdaHatK.Value, kmData.HazardMin, kmData.HazardMax)
-                MathHelper.ClampValue(cells(groupIndex, timeIndex).LambdaHatK.Lower, kmData.HazardCLMin, kmData.HazardCLMax)
-                MathHelper.ClampValue(cells(groupIndex, timeIndex).LambdaHatK.Upper, kmData.HazardCLMin, kmData.HazardCLMax)
+                MathHelper.WidenRange(cells(groupIndex, timeIndex).LambdaHatK.Value, kmData.HazardMin, kmData.HazardMax)
+                MathHelper.WidenRange(cells(groupIndex, timeIndex).LambdaHatK.Lower, kmData.HazardCLMin, kmData.HazardCLMax)
+                MathHelper.WidenRange(cells(groupIndex, timeIndex).LambdaHatK.Upper, kmData.HazardCLMin, kmData.HazardCLMax)
                 ReportWriter3.ComputeHazardLimits(kmData.CL_Type, kmData.ZAlpha, cells(groupIndex, timeIndex).AHat_R_)
-                MathHelper.ClampValue(cells(groupIndex, timeIndex).AHat_R_.Value, kmData.MinHazardRate, kmData.MaxHazardRate)
-                MathHelper.ClampValue(cells(groupIndex, timeIndex).AHat_R_.Lower, kmData.MinHazardRateCL, kmData.MaxHazardRateCL)
-                MathHelper.ClampValue(cells(groupIndex, timeIndex).AHat_R_.Upper, kmData.MinHazardRateCL, kmData.MaxHazardRateCL)
+                MathHelper.WidenRange(cells(groupIndex, timeIndex).AHat_R_.Value, kmData.MinHazardRate, kmData.MaxHazardRate)
+                MathHelper.WidenRange(cells(groupIndex, timeIndex).AHat_R_.Lower, kmData.MinHazardRateCL, kmData.MaxHazardRateCL)
+                MathHelper.WidenRange(cells(groupIndex, timeIndex).AHat_R_.Upper, kmData.MinHazardRateCL, kmData.MaxHazardRateCL)
                 ReportWriter3.ComputeHazardLimits(kmData.CL_Type, kmData.ZAlpha, cells(groupIndex, timeIndex).ABar)
             Next timeIndex
         Next groupIndex

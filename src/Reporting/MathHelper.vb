@@ -231,7 +231,7 @@ Module MathHelper
     End Function
 
     ''' <summary>Widens the running range lowest..highest to take in value; a missing value is skipped.</summary>
-    Sub ClampValue(ByVal value As Double, ByRef lowest As Double, ByRef highest As Double)
+    Sub WidenRange(ByVal value As Double, ByRef lowest As Double, ByRef highest As Double)
         If value = Missing Then Exit Sub
         If value < lowest Then lowest = value
         If value > highest Then highest = value
@@ -360,7 +360,7 @@ Module MathHelper
     End Function
 
     ''' <summary>Common (base 10) logarithm.</summary>
-    Function RoundValue(ByVal value As Double) As Double
+    Function CommonLog(ByVal value As Double) As Double
         Return Math.Log10(value)
     End Function
 
@@ -384,7 +384,7 @@ Module MathHelper
     End Function
 
     ''' <summary>The transform the callers pass kind 4 for: the inverse hyperbolic sine.</summary>
-    Function EvaluatePolynomial(ByVal kind As Integer, ByVal x As Double) As Double
+    Function ArcSinh(ByVal kind As Integer, ByVal x As Double) As Double
         Return Math.Log(x + Math.Sqrt(x * x + 1))
     End Function
 

@@ -192,7 +192,7 @@ Partial Module ReportWriter3
             'Assign the estimate of the hazard function
             kmArr(Row).HT.Value = Sigma_Hazard
 
-            MathHelper.ClampValue(kmArr(Row).HT.Value, KM.HazardMin, KM.HazardMax)
+            MathHelper.WidenRange(kmArr(Row).HT.Value, KM.HazardMin, KM.HazardMax)
 
             'Calculate the variance of H if possible
             If kmArr(Row).Risk >= 1 Then
@@ -203,8 +203,8 @@ Partial Module ReportWriter3
 
                 'Calculate the hazard confidence interval
                 ComputeHazardLimits(KM.CL_Type, KM.ZAlpha, kmArr(Row).HT)
-                MathHelper.ClampValue(kmArr(Row).HT.Lower, KM.HazardCLMin, KM.HazardCLMax)
-                MathHelper.ClampValue(kmArr(Row).HT.Upper, KM.HazardCLMin, KM.HazardCLMax)
+                MathHelper.WidenRange(kmArr(Row).HT.Lower, KM.HazardCLMin, KM.HazardCLMax)
+                MathHelper.WidenRange(kmArr(Row).HT.Upper, KM.HazardCLMin, KM.HazardCLMax)
             End If
 
             'Calculate the variance of S if possible

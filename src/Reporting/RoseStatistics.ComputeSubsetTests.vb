@@ -102,7 +102,7 @@ Partial Module RoseStatistics
                             ' The polynomial is evaluated at the standardized value (RBar - 1.089)
                             ' / 0.258.
                             polyArg = (.RBar - 1.089) / 0.258
-                            score = MathHelper.EvaluatePolynomial(polyOrder, polyArg)
+                            score = MathHelper.ArcSinh(polyOrder, polyArg)
                             sumW = sumW + weight
                             sumWX = sumWX + weight * score
                             sumWXX = sumWXX + weight * score * score

@@ -59,8 +59,8 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
                         If Predictions(_pointIndex) > 0.0# Then _rowValues(4) = Math.Log(Predictions(_pointIndex))
                         Zeta = Math.Log(Predictions(_pointIndex)) - LinearPredictor
                     Case 1
-                        If Predictions(_pointIndex) > 0.0# Then _rowValues(4) = MathHelper.RoundValue(Predictions(_pointIndex))
-                        Zeta = MathHelper.RoundValue(Predictions(_pointIndex)) - LinearPredictor
+                        If Predictions(_pointIndex) > 0.0# Then _rowValues(4) = MathHelper.CommonLog(Predictions(_pointIndex))
+                        Zeta = MathHelper.CommonLog(Predictions(_pointIndex)) - LinearPredictor
                     Case 2
                         If Predictions(_pointIndex) > 0.0# Then _rowValues(4) = Math.Log(Predictions(_pointIndex))
                         Zeta = Math.Log(Predictions(_pointIndex)) - LinearPredictor

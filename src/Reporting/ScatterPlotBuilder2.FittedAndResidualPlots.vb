@@ -110,7 +110,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
                         Case 2, 4, 6, 8    'Data is Transformed
                             .Y = Math.Log(Predictions(_pointIndex))
                         Case 1
-                            .Y = MathHelper.RoundValue(Predictions(_pointIndex))
+                            .Y = MathHelper.CommonLog(Predictions(_pointIndex))
                         Case 3, 5, 7   'Untransformed
                             .Y = Predictions(_pointIndex)
                     End Select
@@ -257,7 +257,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
                         Case 2, 4, 6, 8
                             e(SeriesIndex).Y = Math.Log(Predictions(_pointIndex)) - Weight
                         Case 1
-                            e(SeriesIndex).Y = MathHelper.RoundValue(Predictions(_pointIndex)) - Weight
+                            e(SeriesIndex).Y = MathHelper.CommonLog(Predictions(_pointIndex)) - Weight
                         Case 3, 5, 7
                             e(SeriesIndex).Y = Predictions(_pointIndex) - Weight
                     End Select

@@ -63,7 +63,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
                             Case 1
                                 If CensorSettings.RelTimes(LastIndex) > 0 Then
                                     ' Case 1 uses the rounded time on the raw scale, not its log.
-                                    TickLength = MathHelper.RoundValue(CensorSettings.RelTimes(LastIndex))
+                                    TickLength = MathHelper.CommonLog(CensorSettings.RelTimes(LastIndex))
                                 Else
                                     TickLength = -99
                                 End If

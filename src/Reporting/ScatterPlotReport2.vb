@@ -172,9 +172,9 @@ Module ScatterPlotReport2
 					X2 = points(i).Mean
 					Y1 = points(i).Low
 				Else
-					X1 = MathHelper.RoundValue(Math.Abs(points(i).High))
-					X2 = MathHelper.RoundValue(Math.Abs(points(i).Mean))
-					Y1 = MathHelper.RoundValue(Math.Abs(points(i).Low))
+					X1 = MathHelper.CommonLog(Math.Abs(points(i).High))
+					X2 = MathHelper.CommonLog(Math.Abs(points(i).Mean))
+					Y1 = MathHelper.CommonLog(Math.Abs(points(i).Low))
 				End If
 				DU = points(i).Tolerance
 				' A study is drawn only when High lies on the x range and Tolerance, its row

@@ -50,7 +50,7 @@ Partial Friend NotInheritable Class SpectrumReport
                 _pointIndex = _pointIndex + 1
                 _indexes(_pointIndex) = i
                 _levels(_pointIndex) = x
-                MathHelper.ClampValue(x, MinValue, MaxValue)
+                MathHelper.WidenRange(x, MinValue, MaxValue)
             End If
         Next i
         FactorTotal = _pointIndex
@@ -121,7 +121,7 @@ Partial Friend NotInheritable Class SpectrumReport
         If _logScale = 1 Then
             For _pointIndex = 1 To FactorTotal
                 If _levels(_pointIndex) > 0 Then
-                    _levels(_pointIndex) = MathHelper.RoundValue(_levels(_pointIndex))
+                    _levels(_pointIndex) = MathHelper.CommonLog(_levels(_pointIndex))
                 End If
             Next _pointIndex
         End If

@@ -134,10 +134,10 @@ Module StemLeafPlot
 		Select Case plot.IntervalCount
 			Case 0
 				rangeCount = (lastIndex - firstIndex) + 1
-				' The tolerance is added only when the value is exactly zero, so RoundValue never
+				' The tolerance is added only when the value is exactly zero, so CommonLog never
 				' receives 0.
 				work = Math.Abs(rangeCount) + (1 - Math.Abs(Math.Sign(rangeCount))) * tolerance
-				rangeCount = 10 * MathHelper.RoundValue(work)
+				rangeCount = 10 * MathHelper.CommonLog(work)
 				intervals = CInt(DistributionEstimators.TruncateWithTolerance(rangeCount, tolerance))
 			Case Else
 				intervals = plot.IntervalCount
@@ -159,7 +159,7 @@ Module StemLeafPlot
 
 		' First, find the magnitude of the interval.
 		work = Math.Abs(rawInterval) + (1 - Math.Abs(Math.Sign(rawInterval))) * tolerance
-		magnitude = MathHelper.RoundValue(work)
+		magnitude = MathHelper.CommonLog(work)
 		exponent = CInt(Int(magnitude + tolerance))
 
 		' Next, calculate the power of ten and the mantissa
@@ -688,7 +688,7 @@ Module StemLeafPlot
 			Case 0
 				rangeCount = (lastIndex - firstIndex) + 1
 				work = Math.Abs(rangeCount) + (1 - Math.Abs(Math.Sign(rangeCount))) * tolerance
-				rangeCount = 10 * MathHelper.RoundValue(work)
+				rangeCount = 10 * MathHelper.CommonLog(work)
 				intervals = CInt(DistributionEstimators.TruncateWithTolerance(rangeCount, tolerance))
 			Case Else
 				intervals = plot.IntervalCount
@@ -708,7 +708,7 @@ Module StemLeafPlot
 
 		' First, find the magnitude of the interval.
 		work = Math.Abs(rawInterval) + (1 - Math.Abs(Math.Sign(rawInterval))) * tolerance
-		magnitude = MathHelper.RoundValue(work)
+		magnitude = MathHelper.CommonLog(work)
 		exponent = CInt(Int(magnitude + tolerance))
 
 		' Next, calculate the power of ten and the mantissa

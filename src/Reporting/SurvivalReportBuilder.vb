@@ -136,7 +136,7 @@ L2:
         km.FmtRatio = ValueFormatter.GetFormat(cells(79).Values(0), 0)
         km.LPP.NumSurvivors = CInt(MathHelper.ReadDouble(cells(17).Values(0))) - 1
         If km.LPP.NumSurvivors < 2 Then km.LPP.NumSurvivors = 100
-        ' The running extremes the estimates widen (MathHelper.ClampValue).
+        ' The running extremes the estimates widen (MathHelper.WidenRange).
         km.HazardMin = 1.7E+308 : km.HazardMax = -1.7E+308
         km.HazardCLMin = 1.7E+308 : km.HazardCLMax = -1.7E+308
         km.MinHazardRate = 0 : km.MaxHazardRate = 0

@@ -173,7 +173,7 @@ Module WeibullCalculations
 
    ''' <summary>
    ''' Cumulative hazard -ln(1 - F) at P_x, with its bounds, from the line y1 + M * reduced variate
-   ''' with covariance V. N picks the time transform: 1 natural log, 2 RoundValue, otherwise
+   ''' with covariance V. N picks the time transform: 1 natural log, 2 CommonLog, otherwise
    ''' unchanged. Maxi keeps the running largest m1 across calls, so the caller sets its starting
    ''' value.
    ''' </summary>
@@ -189,7 +189,7 @@ Module WeibullCalculations
                X = System.Math.Log(P_x)
             Case 2
 
-               X = MathHelper.RoundValue(P_x)
+               X = MathHelper.CommonLog(P_x)
             Case Else
 
                X = P_x
@@ -753,7 +753,7 @@ Module WeibullCalculations
                      If Wgrp.TimeScale = 1 Then
                         .Y = Log(TimeDiff)
                      Else
-                        .Y = MathHelper.RoundValue(TimeDiff)
+                        .Y = MathHelper.CommonLog(TimeDiff)
                      End If
                   Else
                      ' A time at or below the threshold has no log, so -99 is plotted instead.
@@ -1297,7 +1297,7 @@ Module WeibullCalculations
             Case 1
                Xi2 = System.Math.Log(P_x)
             Case 2
-               Xi2 = MathHelper.RoundValue(P_x)
+               Xi2 = MathHelper.CommonLog(P_x)
             Case Else
 
                Xi2 = P_x
@@ -1437,7 +1437,7 @@ Module WeibullCalculations
 
                If HSum > 0 Then
                   XHaz(LOW_LEVEL_IDX, ipt) = HSum
-                  MathHelper.ClampValue(HSum, Wgrp.HazardMin, Wgrp.HazardMax)
+                  MathHelper.WidenRange(HSum, Wgrp.HazardMin, Wgrp.HazardMax)
                   SEHAZ(LOW_LEVEL_IDX, ipt) = Sqrt(Abs(VSum))
                   If XHaz(LOW_LEVEL_IDX, ipt) <> -1.7E+308 Then
                      If XHaz(LOW_LEVEL_IDX, ipt) > 0 Then

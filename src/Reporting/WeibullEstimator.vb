@@ -226,7 +226,7 @@ Module WeibullEstimator
                             If data.TransformType = 1 Then
                                 .Y = Math.Log(shifted)
                             Else
-                                .Y = MathHelper.RoundValue(shifted)
+                                .Y = MathHelper.CommonLog(shifted)
                             End If
                         Else
                             ' -99 marks a time at or below the threshold, where the log transform
@@ -439,7 +439,7 @@ Module WeibullEstimator
                         If data.TransformType = 1 Then
                             values(N) = Math.Log(values(N))
                         Else
-                            values(N) = MathHelper.RoundValue(values(N))
+                            values(N) = MathHelper.CommonLog(values(N))
                         End If
                     Else
                         values(N) = 0
@@ -647,7 +647,7 @@ Module WeibullEstimator
                     If data.TransformType = 1 Then
                         pp = Math.Log(pp)
                     ElseIf data.TransformType = 2 Then
-                        pp = MathHelper.RoundValue(pp)
+                        pp = MathHelper.CommonLog(pp)
                     End If
                     ppp = (pp - .wMLE.Shape.Value) / .wMLE.Scale.Value
                     .wMLE.Reliability(index).Value = 1 - NormalDistribution.NormalCdf(ppp)
@@ -1029,7 +1029,7 @@ FitDone:
                     Case 2, 4, 6, 8
                         GYYAve(row) = Math.Log(lowerValues(row))
                     Case 1
-                        GYYAve(row) = MathHelper.RoundValue(lowerValues(row))
+                        GYYAve(row) = MathHelper.CommonLog(lowerValues(row))
                     Case 3, 5, 7
                         GYYAve(row) = lowerValues(row)
                 End Select
@@ -1054,7 +1054,7 @@ FitDone:
                             Case 2, 4, 6, 8
                                 TYVal(row) = Math.Log(upperValues(row))
                             Case 1
-                                TYVal(row) = MathHelper.RoundValue(upperValues(row))
+                                TYVal(row) = MathHelper.CommonLog(upperValues(row))
                             Case 3, 5, 7
                                 TYVal(row) = upperValues(row)
                         End Select

@@ -1290,9 +1290,9 @@ Module WeibullEstimators
                     TempData(I).Hazard(3).Lower = ReportWriter3.NegativeLog(TempData(I).SurvivalCL(3).Upper)
 
                     For K = 1 To 4
-                        MathHelper.ClampValue(TempData(I).Hazard(K).Value, Weibull_Data.HazardValueLow, Weibull_Data.HazardValueHigh)
-                        MathHelper.ClampValue(TempData(I).Hazard(K).Lower, Weibull_Data.HazardLimitLow, Weibull_Data.HazardLimitHigh)
-                        MathHelper.ClampValue(TempData(I).Hazard(K).Upper, Weibull_Data.HazardLimitLow, Weibull_Data.HazardLimitHigh)
+                        MathHelper.WidenRange(TempData(I).Hazard(K).Value, Weibull_Data.HazardValueLow, Weibull_Data.HazardValueHigh)
+                        MathHelper.WidenRange(TempData(I).Hazard(K).Lower, Weibull_Data.HazardLimitLow, Weibull_Data.HazardLimitHigh)
+                        MathHelper.WidenRange(TempData(I).Hazard(K).Upper, Weibull_Data.HazardLimitLow, Weibull_Data.HazardLimitHigh)
                     Next K
 
                 Else

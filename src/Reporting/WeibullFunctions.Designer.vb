@@ -27,7 +27,7 @@ Module WeibullFunctions
                     Dim factor As Double
                     factor = 0.173258430976242
                     Dim z As Double
-                    z = (MathHelper.RoundValue(time) - parms(1)) / parms(2)
+                    z = (MathHelper.CommonLog(time) - parms(1)) / parms(2)
                     density = (factor / parms(2)) * Math.Exp(-z * z / 2) / time
                     Dim survival As Double
                     survival = 1 - NormalDistribution.NormalCdf(z)
@@ -272,7 +272,7 @@ Module WeibullFunctions
                                             term = -1.0E+24
                                         End If
                                     Else
-                                        timeValue = MathHelper.RoundValue(timeValue)
+                                        timeValue = MathHelper.CommonLog(timeValue)
                                         z = (timeValue - location) / scale
                                         Select Case .Censor
                                             Case 0
@@ -301,7 +301,7 @@ Module WeibullFunctions
                                                         term = -1.0E+24
                                                     End If
                                                 Else
-                                                    startValue = MathHelper.RoundValue(startValue)
+                                                    startValue = MathHelper.CommonLog(startValue)
                                                     startZ = (startValue - location) / scale
                                                     term = NormalDistribution.NormalCdf(z)
                                                     other = NormalDistribution.NormalCdf(startZ)
@@ -789,7 +789,7 @@ Module WeibullFunctions
                                     Case 1
                                         mean = mean + Math.Log(.Time - threshold) * .Count
                                     Case 2
-                                        mean = mean + MathHelper.RoundValue(.Time - threshold) * .Count
+                                        mean = mean + MathHelper.CommonLog(.Time - threshold) * .Count
                                     Case Else
                                         mean = mean + (.Time - threshold) * .Count
                                 End Select
@@ -801,7 +801,7 @@ Module WeibullFunctions
                                         Case 1
                                             mean = mean + Math.Log(midpoint) * .Count
                                         Case 2
-                                            mean = mean + MathHelper.RoundValue(midpoint) * .Count
+                                            mean = mean + MathHelper.CommonLog(midpoint) * .Count
                                         Case Else
                                             mean = mean + midpoint * .Count
                                     End Select
@@ -834,7 +834,7 @@ Module WeibullFunctions
                                     Case 1
                                         sumSquares = sumSquares + .Count * Math.Pow(Math.Log(.Time - threshold) - location, 2)
                                     Case 2
-                                        sumSquares = sumSquares + .Count * Math.Pow(MathHelper.RoundValue(.Time - threshold) - location, 2)
+                                        sumSquares = sumSquares + .Count * Math.Pow(MathHelper.CommonLog(.Time - threshold) - location, 2)
                                     Case Else
                                         sumSquares = sumSquares + .Count * Math.Pow(.Time - threshold - location, 2)
                                 End Select

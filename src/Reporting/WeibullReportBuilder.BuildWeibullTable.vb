@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                             ' positive here.
                             _inputValue = Math.Log(_lowerCi)
                         Case 2
-                            _inputValue = MathHelper.RoundValue(_lowerCi)
+                            _inputValue = MathHelper.CommonLog(_lowerCi)
                         Case Else
                             _inputValue = _lowerCi
                     End Select

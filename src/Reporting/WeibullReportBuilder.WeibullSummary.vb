@@ -97,7 +97,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                         Case 1
                             _inputValue = Math.Log(_lowerCi)
                         Case 2
-                            _inputValue = MathHelper.RoundValue(_lowerCi)
+                            _inputValue = MathHelper.CommonLog(_lowerCi)
                         Case Else
                             _inputValue = _lowerCi
                     End Select

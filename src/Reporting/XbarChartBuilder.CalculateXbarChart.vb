@@ -230,8 +230,8 @@ Partial Friend NotInheritable Class XbarChartBuilder
 						If _flagValues(_panelIndex) = False Then
 							_yieldValue = _extraValues(_panelIndex)
 							_extraB(_panelIndex) = _yieldValue
-							MathHelper.ClampValue(_yieldValue, _curvatureValue, _strainValue)
-							MathHelper.ClampValue(_yieldValue, _dofLimit, _dofTolerance)
+							MathHelper.WidenRange(_yieldValue, _curvatureValue, _strainValue)
+							MathHelper.WidenRange(_yieldValue, _dofLimit, _dofTolerance)
 							_shrinkageValue += _extraB(_panelIndex)
 							_nodeCount += 1
 							ChartTypes(_barCount).RawData(_nodeCount) = _yieldValue
@@ -282,8 +282,8 @@ Partial Friend NotInheritable Class XbarChartBuilder
 					End If
 
 
-					MathHelper.ClampValue(ChartTypes(_barCount).Range, MinBarLower, MaxBarUpper)
-					MathHelper.ClampValue(ChartTypes(_barCount).xbar, _minLimit, _fatigueValue)
+					MathHelper.WidenRange(ChartTypes(_barCount).Range, MinBarLower, MaxBarUpper)
+					MathHelper.WidenRange(ChartTypes(_barCount).xbar, _minLimit, _fatigueValue)
 
 					' Subgroups with no values do not lower the minimum count.
 					If _nodeCount > 0 And ColumnIndex > 0 Then
@@ -349,7 +349,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 								_zValues(ColumnIndex) += (ChartTypes(_barCount).SD * ChartTypes(_barCount).SD * (_nodeCount - 1))
 							End If
 
-							MathHelper.ClampValue(ChartTypes(_barCount).SD, _sectionRadius, _sectionModulus)
+							MathHelper.WidenRange(ChartTypes(_barCount).SD, _sectionRadius, _sectionModulus)
 							If ColumnIndex > 0 Then
 								_rulerPositions(ColumnIndex) += ChartTypes(_barCount).SD
 							End If
@@ -459,8 +459,8 @@ Partial Friend NotInheritable Class XbarChartBuilder
 									_yieldValue = _extraValues(_valueTypesA(_panelIndex).VarNo)
 									_extraB(_panelIndex) = _yieldValue
 
-									MathHelper.ClampValue(_yieldValue, _curvatureValue, _strainValue)
-									MathHelper.ClampValue(_yieldValue, _dofLimit, _dofTolerance)
+									MathHelper.WidenRange(_yieldValue, _curvatureValue, _strainValue)
+									MathHelper.WidenRange(_yieldValue, _dofLimit, _dofTolerance)
 									_shrinkageValue += _extraB(_panelIndex)
 									_nodeCount += 1
 									ChartTypes(_barCount).RawData(_nodeCount) = _yieldValue
@@ -505,8 +505,8 @@ Partial Friend NotInheritable Class XbarChartBuilder
 							End If
 
 
-							MathHelper.ClampValue(ChartTypes(_barCount).Range, MinBarLower, MaxBarUpper)
-							MathHelper.ClampValue(ChartTypes(_barCount).xbar, _minLimit, _fatigueValue)
+							MathHelper.WidenRange(ChartTypes(_barCount).Range, MinBarLower, MaxBarUpper)
+							MathHelper.WidenRange(ChartTypes(_barCount).xbar, _minLimit, _fatigueValue)
 
 							If _nodeCount > 0 And ColumnIndex > 0 Then
 								If _nodeCount < _chartParams.mincount(ColumnIndex) Then _chartParams.mincount(ColumnIndex) = _nodeCount
@@ -558,7 +558,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 										_zValues(ColumnIndex) = _zValues(ColumnIndex) + (ChartTypes(_barCount).SD * ChartTypes(_barCount).SD * (_nodeCount - 1))
 									End If
 
-									MathHelper.ClampValue(ChartTypes(_barCount).SD, _sectionRadius, _sectionModulus)
+									MathHelper.WidenRange(ChartTypes(_barCount).SD, _sectionRadius, _sectionModulus)
 									If ColumnIndex > 0 Then
 										_rulerPositions(ColumnIndex) += ChartTypes(_barCount).SD
 									End If
@@ -664,7 +664,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 						_flagCount += 1
 						ChartTypes(_barCount).Range = Abs(_maxFactor - _axisAngle)
 
-						MathHelper.ClampValue(ChartTypes(_barCount).Range, MinBarLower, MaxBarUpper)
+						MathHelper.WidenRange(ChartTypes(_barCount).Range, MinBarLower, MaxBarUpper)
 						_scaleLimit += ChartTypes(_barCount).Range
 					Else
 						ChartTypes(_barCount).Range = -1.7E+308

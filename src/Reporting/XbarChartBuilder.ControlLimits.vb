@@ -93,10 +93,10 @@ Partial Friend NotInheritable Class XbarChartBuilder
             ' The upper spec needs the flag to be exactly -1 (True); the lower spec takes any
             ' nonzero flag.
             If (_chartParams.UpperSpecFlag = -1) Then
-                MathHelper.ClampValue(_chartParams.UpperSpec, _minLimit, _fatigueValue)
+                MathHelper.WidenRange(_chartParams.UpperSpec, _minLimit, _fatigueValue)
             End If
             If (_chartParams.LowerSpecFlag <> 0) Then
-                MathHelper.ClampValue(_chartParams.LowerSpec, _minLimit, _fatigueValue)
+                MathHelper.WidenRange(_chartParams.LowerSpec, _minLimit, _fatigueValue)
             End If
         End If
 

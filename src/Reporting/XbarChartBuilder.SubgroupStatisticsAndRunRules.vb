@@ -87,16 +87,16 @@ Partial Friend NotInheritable Class XbarChartBuilder
 					_axisOrigin = _chartParams.PrimaryMult * _plotAngle
 					ChartTypes(_barCount).XPriLimits.Upper = _chartParams.Mean(ColumnIndex) + _axisOrigin
 					ChartTypes(_barCount).XPriLimits.Lower = _chartParams.Mean(ColumnIndex) - _axisOrigin
-					MathHelper.ClampValue(ChartTypes(_barCount).XPriLimits.Upper, _dofWeight, _dofScale)
-					MathHelper.ClampValue(ChartTypes(_barCount).XPriLimits.Lower, _dofWeight, _dofScale)
+					MathHelper.WidenRange(ChartTypes(_barCount).XPriLimits.Upper, _dofWeight, _dofScale)
+					MathHelper.WidenRange(ChartTypes(_barCount).XPriLimits.Lower, _dofWeight, _dofScale)
 				End If
 
 				If _chartParams.SecondaryFlag = 1 Then
 					_axisOrigin = (_chartParams.SecondaryMult * _plotAngle)
 					ChartTypes(_barCount).XSecLimits.Upper = _chartParams.Mean(ColumnIndex) + _axisOrigin
 					ChartTypes(_barCount).XSecLimits.Lower = _chartParams.Mean(ColumnIndex) - _axisOrigin
-					MathHelper.ClampValue(ChartTypes(_barCount).XSecLimits.Upper, _dofWeight, _dofScale)
-					MathHelper.ClampValue(ChartTypes(_barCount).XSecLimits.Lower, _dofWeight, _dofScale)
+					MathHelper.WidenRange(ChartTypes(_barCount).XSecLimits.Upper, _dofWeight, _dofScale)
+					MathHelper.WidenRange(ChartTypes(_barCount).XSecLimits.Lower, _dofWeight, _dofScale)
 				End If
 
 				' Mean(ColumnIndex) is reused here as the range/SD center line, so the X limits
@@ -137,8 +137,8 @@ Partial Friend NotInheritable Class XbarChartBuilder
 						ChartTypes(_barCount).Rprilimits.Lower = _chartParams.Mean(ColumnIndex) - _axisOrigin
 					End If
 
-					MathHelper.ClampValue(ChartTypes(_barCount).Rprilimits.Upper, _thresholdValue, _gravityValue)
-					MathHelper.ClampValue(ChartTypes(_barCount).Rprilimits.Lower, _thresholdValue, _gravityValue)
+					MathHelper.WidenRange(ChartTypes(_barCount).Rprilimits.Upper, _thresholdValue, _gravityValue)
+					MathHelper.WidenRange(ChartTypes(_barCount).Rprilimits.Lower, _thresholdValue, _gravityValue)
 				End If
 
 				If _chartParams.SecondaryFlag = 1 Then
@@ -151,8 +151,8 @@ Partial Friend NotInheritable Class XbarChartBuilder
 						ChartTypes(_barCount).RSecLimits.Lower = _chartParams.Mean(ColumnIndex) - _axisOrigin
 					End If
 
-					MathHelper.ClampValue(ChartTypes(_barCount).RSecLimits.Upper, _thresholdValue, _gravityValue)
-					MathHelper.ClampValue(ChartTypes(_barCount).RSecLimits.Lower, _thresholdValue, _gravityValue)
+					MathHelper.WidenRange(ChartTypes(_barCount).RSecLimits.Upper, _thresholdValue, _gravityValue)
+					MathHelper.WidenRange(ChartTypes(_barCount).RSecLimits.Lower, _thresholdValue, _gravityValue)
 				End If
 			End If
 		Next

@@ -188,8 +188,8 @@ If ChartParameters.InputType = 0 Then
 				If Not _flagArray(_pageWidth) Then
 					_sampleStdDev = CDbl(_doseRecords(_pageWidth))
 					_doseWeights(_pageWidth) = _sampleStdDev
-					MathHelper.ClampValue(_sampleStdDev, _varianceTotal, _sigmaEstimate)
-					MathHelper.ClampValue(_sampleStdDev, _doseLimit, _doseRate)
+					MathHelper.WidenRange(_sampleStdDev, _varianceTotal, _sigmaEstimate)
+					MathHelper.WidenRange(_sampleStdDev, _doseLimit, _doseRate)
 					_processSigma += _doseWeights(_pageWidth)
 					_columnCount += 1
 					ChartStatistics(PointIndex).RawData(_columnCount) = _sampleStdDev
@@ -223,8 +223,8 @@ If ChartParameters.InputType = 0 Then
 				ChartStatistics(PointIndex).ErLimits.Upper = -1.7e+308
 				ChartStatistics(PointIndex).ErLimits.Lower = -1.7e+308
 			End If
-			MathHelper.ClampValue(ChartStatistics(PointIndex).Range, LowerBarMin, UpperBarMax)
-			MathHelper.ClampValue(ChartStatistics(PointIndex).xbar, _globalMin, _globalMax)
+			MathHelper.WidenRange(ChartStatistics(PointIndex).Range, LowerBarMin, UpperBarMax)
+			MathHelper.WidenRange(ChartStatistics(PointIndex).xbar, _globalMin, _globalMax)
 			If _columnCount > 0 And ChartIndex > 0 Then
 				If _columnCount < ChartParameters.mincount(ChartIndex) Then ChartParameters.mincount(ChartIndex) = _columnCount
 			End If
@@ -264,7 +264,7 @@ If ChartParameters.InputType = 0 Then
 					' later. For example, SD 2 with n = 3 and SD 1 with n = 2 give sqrt((8 + 1) /
 					' 3), about 1.73. A subgroup whose values are all equal adds only its n - 1.
 					If ChartIndex > 0 Then _plotZValues(ChartIndex) += ChartStatistics(PointIndex).SD * ChartStatistics(PointIndex).SD * (_columnCount - 1)
-					MathHelper.ClampValue(ChartStatistics(PointIndex).SD, _sectionOffset, _sectionHeight)
+					MathHelper.WidenRange(ChartStatistics(PointIndex).SD, _sectionOffset, _sectionHeight)
 					If ChartIndex > 0 Then
 						_rulerMarks(ChartIndex) += ChartStatistics(PointIndex).SD
 					End If
@@ -347,8 +347,8 @@ Else
 						If Not _valueTypesA(_pageWidth).IsMissing Then
 							_sampleStdDev = CDbl(_doseRecords(_valueTypesA(_pageWidth).VarNo))
 							_doseWeights(_pageWidth) = _sampleStdDev
-							MathHelper.ClampValue(_sampleStdDev, _varianceTotal, _sigmaEstimate)
-							MathHelper.ClampValue(_sampleStdDev, _doseLimit, _doseRate)
+							MathHelper.WidenRange(_sampleStdDev, _varianceTotal, _sigmaEstimate)
+							MathHelper.WidenRange(_sampleStdDev, _doseLimit, _doseRate)
 							_processSigma += _doseWeights(_pageWidth)
 							_columnCount += 1
 							ChartStatistics(PointIndex).RawData(_columnCount) = _sampleStdDev
@@ -381,8 +381,8 @@ Else
 						ChartStatistics(PointIndex).ErLimits.Upper = -1.7e+308
 						ChartStatistics(PointIndex).ErLimits.Lower = -1.7e+308
 					End If
-					MathHelper.ClampValue(ChartStatistics(PointIndex).Range, LowerBarMin, UpperBarMax)
-					MathHelper.ClampValue(ChartStatistics(PointIndex).xbar, _globalMin, _globalMax)
+					MathHelper.WidenRange(ChartStatistics(PointIndex).Range, LowerBarMin, UpperBarMax)
+					MathHelper.WidenRange(ChartStatistics(PointIndex).xbar, _globalMin, _globalMax)
 					If _columnCount > 0 And ChartIndex > 0 Then
 						If _columnCount < ChartParameters.mincount(ChartIndex) Then ChartParameters.mincount(ChartIndex) = _columnCount
 					End If
@@ -415,7 +415,7 @@ Else
 						If ChartStatistics(PointIndex).SD > 0.0 Then
 							ChartStatistics(PointIndex).SD = Math.Sqrt(ChartStatistics(PointIndex).SD / (_columnCount - 1))
 							If ChartIndex > 0 Then _plotZValues(ChartIndex) += ChartStatistics(PointIndex).SD * ChartStatistics(PointIndex).SD * (_columnCount - 1)
-							MathHelper.ClampValue(ChartStatistics(PointIndex).SD, _sectionOffset, _sectionHeight)
+							MathHelper.WidenRange(ChartStatistics(PointIndex).SD, _sectionOffset, _sectionHeight)
 							If ChartIndex > 0 Then
 								_rulerMarks(ChartIndex) += ChartStatistics(PointIndex).SD
 							End If
@@ -499,7 +499,7 @@ For ChartIndex = 1 To RowCount
 			If _yUpperBound <> -1.7e+308 And _plotSeriesScale <> -1.7e+308 Then
 				_gridRows += 1
 				ChartStatistics(PointIndex).Range = Math.Abs(_yUpperBound - _plotSeriesScale)
-				MathHelper.ClampValue(ChartStatistics(PointIndex).Range, LowerBarMin, UpperBarMax)
+				MathHelper.WidenRange(ChartStatistics(PointIndex).Range, LowerBarMin, UpperBarMax)
 				_pValue += ChartStatistics(PointIndex).Range
 			Else
 				ChartStatistics(PointIndex).Range = -1.7e+308

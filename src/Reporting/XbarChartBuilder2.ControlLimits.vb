@@ -9,7 +9,7 @@ Friend NotInheritable Partial Class XbarChartBuilder2
 		If ChartParameters.PrimaryFlag + ChartParameters.SecondaryFlag = 0 Then Exit Sub
 		
 		' Seeded near the Double limits (about ±1.7E+308) so any finite limit falls between them.
-		' The pair goes to ClampValue for the mean limits only.
+		' The pair goes to WidenRange for the mean limits only.
 		XLimitTemp = -1.7E+308
 		
 		XLimitSign = -XLimitTemp
@@ -53,16 +53,16 @@ Friend NotInheritable Partial Class XbarChartBuilder2
 					ChartStatistics(PointIndex).XPriLimits.Upper = ChartParameters.Mean(ChartIndex) + LimitWidth
 					ChartStatistics(PointIndex).XPriLimits.Lower = ChartParameters.Mean(ChartIndex) - LimitWidth
 					
-                    MathHelper.ClampValue(ChartStatistics(PointIndex).XPriLimits.Upper, XLimitSign, XLimitTemp)
-                    MathHelper.ClampValue(ChartStatistics(PointIndex).XPriLimits.Lower, XLimitSign, XLimitTemp)
+                    MathHelper.WidenRange(ChartStatistics(PointIndex).XPriLimits.Upper, XLimitSign, XLimitTemp)
+                    MathHelper.WidenRange(ChartStatistics(PointIndex).XPriLimits.Lower, XLimitSign, XLimitTemp)
 				End If
 				If ChartParameters.SecondaryFlag = 1 Then
 					LimitWidth = ChartParameters.SecondaryMult * SubgroupSigma
 					ChartStatistics(PointIndex).XSecLimits.Upper = ChartParameters.Mean(ChartIndex) + LimitWidth
 					ChartStatistics(PointIndex).XSecLimits.Lower = ChartParameters.Mean(ChartIndex) - LimitWidth
 					
-                    MathHelper.ClampValue(ChartStatistics(PointIndex).XSecLimits.Upper, XLimitSign, XLimitTemp)
-                    MathHelper.ClampValue(ChartStatistics(PointIndex).XSecLimits.Lower, XLimitSign, XLimitTemp)
+                    MathHelper.WidenRange(ChartStatistics(PointIndex).XSecLimits.Upper, XLimitSign, XLimitTemp)
+                    MathHelper.WidenRange(ChartStatistics(PointIndex).XSecLimits.Lower, XLimitSign, XLimitTemp)
 				End If
 				
 				' A RangeChart of 0 takes its center from MeanTable with the d3 factor. Any other
@@ -105,8 +105,8 @@ Friend NotInheritable Partial Class XbarChartBuilder2
 						ChartStatistics(PointIndex).Rprilimits.Lower = ChartParameters.Mean(ChartIndex) - LimitWidth
 					End If
 					
-                    MathHelper.ClampValue(ChartStatistics(PointIndex).Rprilimits.Upper, PrimaryLimitMin, PrimaryLimitMax)
-                    MathHelper.ClampValue(ChartStatistics(PointIndex).Rprilimits.Lower, PrimaryLimitMin, PrimaryLimitMax)
+                    MathHelper.WidenRange(ChartStatistics(PointIndex).Rprilimits.Upper, PrimaryLimitMin, PrimaryLimitMax)
+                    MathHelper.WidenRange(ChartStatistics(PointIndex).Rprilimits.Lower, PrimaryLimitMin, PrimaryLimitMax)
 				End If
 				
 				If ChartParameters.SecondaryFlag = 1 Then
@@ -120,8 +120,8 @@ Friend NotInheritable Partial Class XbarChartBuilder2
 						ChartStatistics(PointIndex).RSecLimits.Lower = ChartParameters.Mean(ChartIndex) - LimitWidth
 					End If
 					
-                    MathHelper.ClampValue(ChartStatistics(PointIndex).RSecLimits.Upper, PrimaryLimitMin, PrimaryLimitMax)
-                    MathHelper.ClampValue(ChartStatistics(PointIndex).RSecLimits.Lower, PrimaryLimitMin, PrimaryLimitMax)
+                    MathHelper.WidenRange(ChartStatistics(PointIndex).RSecLimits.Upper, PrimaryLimitMin, PrimaryLimitMax)
+                    MathHelper.WidenRange(ChartStatistics(PointIndex).RSecLimits.Lower, PrimaryLimitMin, PrimaryLimitMax)
 				End If
 			End If
 		Next PointIndex

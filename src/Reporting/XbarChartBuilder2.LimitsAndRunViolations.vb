@@ -10,9 +10,9 @@ Namespace Reporting
         Private Sub CalculateLimits()
             If ChartParameters.showspecs = 1 Then
                 If ChartParameters.UpperSpecFlag = -1 Then
-                    MathHelper.ClampValue(ChartParameters.UpperSpec, _globalMin, _globalMax)
+                    MathHelper.WidenRange(ChartParameters.UpperSpec, _globalMin, _globalMax)
                 End If
-                If ChartParameters.LowerSpecFlag Then MathHelper.ClampValue(ChartParameters.LowerSpec, _globalMin, _globalMax)
+                If ChartParameters.LowerSpecFlag Then MathHelper.WidenRange(ChartParameters.LowerSpec, _globalMin, _globalMax)
             End If
 
             _fStatistic = Math.Sqrt(ChartParameters.MaxCount)

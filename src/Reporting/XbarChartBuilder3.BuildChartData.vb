@@ -245,8 +245,8 @@ Namespace Reporting
                             If FlagValues(RunCount) = False Then
                                 FirstSpread = FirstObjects(RunCount)
                                 SecondVector(RunCount) = FirstSpread
-                                MathHelper.ClampValue(FirstSpread, TotalValue, ErrorValue)
-                                MathHelper.ClampValue(FirstSpread, FourthTableValue, ThirdTableValue)
+                                MathHelper.WidenRange(FirstSpread, TotalValue, ErrorValue)
+                                MathHelper.WidenRange(FirstSpread, FourthTableValue, ThirdTableValue)
                                 FourthSpread = FourthSpread + SecondVector(RunCount)
                                 ColumnCount = ColumnCount + 1
                                 BarTypes(_subgroupIndex).RawData(ColumnCount) = FirstSpread
@@ -292,8 +292,8 @@ Namespace Reporting
                         End If
 
                         '  Selects max and min
-                        MathHelper.ClampValue(BarTypes(_subgroupIndex).Range, FourthAmount, MaxUpperLimit)
-                        MathHelper.ClampValue(BarTypes(_subgroupIndex).xbar, SixthSpread, FifthSpread)
+                        MathHelper.WidenRange(BarTypes(_subgroupIndex).Range, FourthAmount, MaxUpperLimit)
+                        MathHelper.WidenRange(BarTypes(_subgroupIndex).xbar, SixthSpread, FifthSpread)
 
                         ' Check for min and max count
                         If ColumnCount > 0 And FirstSection > 0 Then
@@ -354,7 +354,7 @@ Namespace Reporting
                                 ' (2 + 1) = 3.33.
                                 If FirstSection > 0 Then ThirdScatter(FirstSection) += BarTypes(_subgroupIndex).SD * BarTypes(_subgroupIndex).SD * (ColumnCount - 1)
 
-                                MathHelper.ClampValue(BarTypes(_subgroupIndex).SD, FifthPeak, FourthPeak)
+                                MathHelper.WidenRange(BarTypes(_subgroupIndex).SD, FifthPeak, FourthPeak)
                                 If FirstSection > 0 Then PeakValues(FirstSection) += BarTypes(_subgroupIndex).SD
                             End If
 
@@ -471,8 +471,8 @@ Namespace Reporting
                                         ' record read.
                                         FirstSpread = FirstObjects(FirstValueTypes(RunCount).VarNo)
                                         SecondVector(RunCount) = FirstSpread
-                                        MathHelper.ClampValue(FirstSpread, TotalValue, ErrorValue)
-                                        MathHelper.ClampValue(FirstSpread, FourthTableValue, ThirdTableValue)
+                                        MathHelper.WidenRange(FirstSpread, TotalValue, ErrorValue)
+                                        MathHelper.WidenRange(FirstSpread, FourthTableValue, ThirdTableValue)
                                         FourthSpread = FourthSpread + SecondVector(RunCount)
                                         ColumnCount = ColumnCount + 1
                                         BarTypes(_subgroupIndex).RawData(ColumnCount) = FirstSpread
@@ -512,8 +512,8 @@ Namespace Reporting
                                 End If
 
                                 '  Selects max and min
-                                MathHelper.ClampValue(BarTypes(_subgroupIndex).Range, FourthAmount, MaxUpperLimit)
-                                MathHelper.ClampValue(BarTypes(_subgroupIndex).xbar, SixthSpread, FifthSpread)
+                                MathHelper.WidenRange(BarTypes(_subgroupIndex).Range, FourthAmount, MaxUpperLimit)
+                                MathHelper.WidenRange(BarTypes(_subgroupIndex).xbar, SixthSpread, FifthSpread)
 
                                 ' Check for min and max count
                                 If ColumnCount > 0 And FirstSection > 0 Then
@@ -558,7 +558,7 @@ Namespace Reporting
                                         BarTypes(_subgroupIndex).SD = Math.Sqrt(BarTypes(_subgroupIndex).SD / (ColumnCount - 1))
                                         If FirstSection > 0 Then ThirdScatter(FirstSection) += BarTypes(_subgroupIndex).SD * BarTypes(_subgroupIndex).SD * (ColumnCount - 1)
 
-                                        MathHelper.ClampValue(BarTypes(_subgroupIndex).SD, FifthPeak, FourthPeak)
+                                        MathHelper.WidenRange(BarTypes(_subgroupIndex).SD, FifthPeak, FourthPeak)
                                         If FirstSection > 0 Then PeakValues(FirstSection) += BarTypes(_subgroupIndex).SD
                                     End If
                                 ElseIf FirstValueTypes(1).IsMissing = False Then
@@ -690,7 +690,7 @@ Namespace Reporting
 
                             PrintCount += 1   'This is the number of differences used to calculate averages
                             BarTypes(_subgroupIndex).Range = Math.Abs(RightMargin - SecondCenter)
-                            MathHelper.ClampValue(BarTypes(_subgroupIndex).Range, FourthAmount, MaxUpperLimit)
+                            MathHelper.WidenRange(BarTypes(_subgroupIndex).Range, FourthAmount, MaxUpperLimit)
                             LabelValue += BarTypes(_subgroupIndex).Range
                         Else
                             BarTypes(_subgroupIndex).Range = -1.7E+308

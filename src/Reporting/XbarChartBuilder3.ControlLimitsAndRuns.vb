@@ -47,15 +47,15 @@ Partial Friend NotInheritable Class XbarChartBuilder3
                     FirstSlope = _chartParams.PrimaryMult * ScatterOffset
                     BarTypes(_subgroupIndex).XPriLimits.Upper = _chartParams.Mean(FirstSection) + FirstSlope
                     BarTypes(_subgroupIndex).XPriLimits.Lower = _chartParams.Mean(FirstSection) - FirstSlope
-                    MathHelper.ClampValue(BarTypes(_subgroupIndex).XPriLimits.Upper, SecondTableValue, FirstTableValue)
-                    MathHelper.ClampValue(BarTypes(_subgroupIndex).XPriLimits.Lower, SecondTableValue, FirstTableValue)
+                    MathHelper.WidenRange(BarTypes(_subgroupIndex).XPriLimits.Upper, SecondTableValue, FirstTableValue)
+                    MathHelper.WidenRange(BarTypes(_subgroupIndex).XPriLimits.Lower, SecondTableValue, FirstTableValue)
                 End If
                 If _chartParams.SecondaryFlag = 1 Then
                     FirstSlope = _chartParams.SecondaryMult * ScatterOffset
                     BarTypes(_subgroupIndex).XSecLimits.Upper = _chartParams.Mean(FirstSection) + FirstSlope
                     BarTypes(_subgroupIndex).XSecLimits.Lower = _chartParams.Mean(FirstSection) - FirstSlope
-                    MathHelper.ClampValue(BarTypes(_subgroupIndex).XSecLimits.Upper, SecondTableValue, FirstTableValue)
-                    MathHelper.ClampValue(BarTypes(_subgroupIndex).XSecLimits.Lower, SecondTableValue, FirstTableValue)
+                    MathHelper.WidenRange(BarTypes(_subgroupIndex).XSecLimits.Upper, SecondTableValue, FirstTableValue)
+                    MathHelper.WidenRange(BarTypes(_subgroupIndex).XSecLimits.Lower, SecondTableValue, FirstTableValue)
                 End If
                 'Adjust means for Range mode
                 If _chartParams.RangeChart = 0 Then
@@ -93,8 +93,8 @@ Partial Friend NotInheritable Class XbarChartBuilder3
                             _chartParams.Mean(FirstSection) - FirstSlope
                     End If
                     ' The spread chart keeps its own bounds, separate from the average chart's.
-                    MathHelper.ClampValue(BarTypes(_subgroupIndex).Rprilimits.Upper, SecondLoad, FirstLoad)
-                    MathHelper.ClampValue(BarTypes(_subgroupIndex).Rprilimits.Lower, SecondLoad, FirstLoad)
+                    MathHelper.WidenRange(BarTypes(_subgroupIndex).Rprilimits.Upper, SecondLoad, FirstLoad)
+                    MathHelper.WidenRange(BarTypes(_subgroupIndex).Rprilimits.Lower, SecondLoad, FirstLoad)
                 End If
                 'For Secondary R chart, set up control limits
                 If _chartParams.SecondaryFlag = 1 Then
@@ -107,8 +107,8 @@ Partial Friend NotInheritable Class XbarChartBuilder3
                         BarTypes(_subgroupIndex).RSecLimits.Lower =
                                 _chartParams.Mean(FirstSection) - FirstSlope
                     End If
-                    MathHelper.ClampValue(BarTypes(_subgroupIndex).RSecLimits.Upper, SecondLoad, FirstLoad)
-                    MathHelper.ClampValue(BarTypes(_subgroupIndex).RSecLimits.Lower, SecondLoad, FirstLoad)
+                    MathHelper.WidenRange(BarTypes(_subgroupIndex).RSecLimits.Upper, SecondLoad, FirstLoad)
+                    MathHelper.WidenRange(BarTypes(_subgroupIndex).RSecLimits.Lower, SecondLoad, FirstLoad)
                 End If
             End If
         Next

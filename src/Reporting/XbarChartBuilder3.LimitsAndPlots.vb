@@ -110,10 +110,10 @@ Namespace Reporting
             ' widens them.
             If _chartParams.showspecs = 1 Then
                 If _chartParams.UpperSpecFlag = -1 Then
-                    MathHelper.ClampValue(_chartParams.UpperSpec, SixthSpread, FifthSpread)
+                    MathHelper.WidenRange(_chartParams.UpperSpec, SixthSpread, FifthSpread)
                 End If
                 If _chartParams.LowerSpecFlag <> 0 Then
-                    MathHelper.ClampValue(_chartParams.LowerSpec, SixthSpread, FifthSpread)
+                    MathHelper.WidenRange(_chartParams.LowerSpec, SixthSpread, FifthSpread)
                 End If
             End If
             ' A zero MaxCount makes XSigma infinite, because Double division does not throw.

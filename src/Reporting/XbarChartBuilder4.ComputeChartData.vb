@@ -34,7 +34,7 @@ Partial Friend NotInheritable Class XbarChartBuilder4
         ReDim QcParams.pBarLow(PanelLeft)
         ReDim QcParams.pBarUp(PanelLeft)
         ReDim Xs(QcParams.NumVars)
-        ' Each low/high pair starts at the opposite extreme before the ClampValue calls below.
+        ' Each low/high pair starts at the opposite extreme before the WidenRange calls below.
         Bias = 1.7E+308
         Weight = -1.7E+308
         Tolerance = Bias
@@ -129,9 +129,9 @@ Partial Friend NotInheritable Class XbarChartBuilder4
                             QcParams.nSum(ColorIndex) += FillRatio
                             QcParams.Count(ColorIndex) += 1
                         End If
-                        MathHelper.ClampValue(FillRatio, Bias, Weight)
-                        MathHelper.ClampValue(XBars(QcParams.obscount).xbar, Tolerance, Ratio)
-                        MathHelper.ClampValue(StrokeRatio, Offset, Gain)
+                        MathHelper.WidenRange(FillRatio, Bias, Weight)
+                        MathHelper.WidenRange(XBars(QcParams.obscount).xbar, Tolerance, Ratio)
+                        MathHelper.WidenRange(StrokeRatio, Offset, Gain)
                         If QcParams.LabelVar > 0 Then
                             Caption = Cells(QcParams.LabelVar)
                             If Caption > "" Then

@@ -120,9 +120,9 @@ Namespace Reporting
                                 _chartParams.Count(_rowIndex) = _chartParams.Count(_rowIndex) + 1
                             End If
                             'compute global stats
-                            MathHelper.ClampValue(_ratioValue, _meanValue, _deviationValue)
-                            MathHelper.ClampValue(_xbarData(_chartParams.obscount).xbar, _plotHeight, _plotWidth)
-                            MathHelper.ClampValue(_thresholdValue, _plotY, _plotX)
+                            MathHelper.WidenRange(_ratioValue, _meanValue, _deviationValue)
+                            MathHelper.WidenRange(_xbarData(_chartParams.obscount).xbar, _plotHeight, _plotWidth)
+                            MathHelper.WidenRange(_thresholdValue, _plotY, _plotX)
                             ' get eventual point labels and labels
                             If _chartParams.LabelVar > 0 Then
                                 _noteText = CStr(_objectItemsA(_chartParams.LabelVar))

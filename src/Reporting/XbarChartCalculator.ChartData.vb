@@ -233,8 +233,8 @@ Partial Friend NotInheritable Class XbarChartCalculator
                         If Not Enabled(_rawIndex) Then
                             CurrentValue = Options(_rawIndex)
                             Upper(_rawIndex) = CurrentValue
-                            MathHelper.ClampValue(CurrentValue, Curvature, Strain)
-                            MathHelper.ClampValue(CurrentValue, Rate, Decay)
+                            MathHelper.WidenRange(CurrentValue, Curvature, Strain)
+                            MathHelper.WidenRange(CurrentValue, Rate, Decay)
                             Wavelength = Wavelength + Upper(_rawIndex)
                             ColumnCount = ColumnCount + 1
                             XbarPoints(_segmentIndex).RawData(ColumnCount) = CurrentValue
@@ -280,8 +280,8 @@ Partial Friend NotInheritable Class XbarChartCalculator
                         XbarPoints(_segmentIndex).ErLimits.Lower = -NC
                     End If
 
-                    MathHelper.ClampValue(XbarPoints(_segmentIndex).Range, Lambda, Kappa)
-                    MathHelper.ClampValue(XbarPoints(_segmentIndex).xbar, Amplitude, Frequency)
+                    MathHelper.WidenRange(XbarPoints(_segmentIndex).Range, Lambda, Kappa)
+                    MathHelper.WidenRange(XbarPoints(_segmentIndex).xbar, Amplitude, Frequency)
 
                     If ColumnCount > 0 And _rowIndex > 0 Then
                         If ColumnCount < _parameters.mincount(_rowIndex) Then
@@ -343,7 +343,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
 
                             If _rowIndex > 0 Then Gradients(_rowIndex) += ColumnCount - 1 'sum of degrees of freedom
 
-                            MathHelper.ClampValue(XbarPoints(_segmentIndex).SD, Norm, Residual)
+                            MathHelper.WidenRange(XbarPoints(_segmentIndex).SD, Norm, Residual)
                             If _rowIndex > 0 Then
                                 Vector(_rowIndex) = Vector(_rowIndex) + XbarPoints(_segmentIndex).SD
                             End If
@@ -441,8 +441,8 @@ Partial Friend NotInheritable Class XbarChartCalculator
                                 If Not Entries(_rawIndex).IsMissing Then
                                     CurrentValue = Options(Entries(_rawIndex).VarNo)
                                     Upper(_rawIndex) = CurrentValue
-                                    MathHelper.ClampValue(CurrentValue, Curvature, Strain)
-                                    MathHelper.ClampValue(CurrentValue, Rate, Decay)
+                                    MathHelper.WidenRange(CurrentValue, Curvature, Strain)
+                                    MathHelper.WidenRange(CurrentValue, Rate, Decay)
                                     Wavelength = Wavelength + Upper(_rawIndex)
                                     ColumnCount = ColumnCount + 1
                                     XbarPoints(_segmentIndex).RawData(ColumnCount) = CurrentValue
@@ -483,8 +483,8 @@ Partial Friend NotInheritable Class XbarChartCalculator
                                 XbarPoints(_segmentIndex).ErLimits.Lower = -NC
                             End If
 
-                            MathHelper.ClampValue(XbarPoints(_segmentIndex).Range, Lambda, Kappa)
-                            MathHelper.ClampValue(XbarPoints(_segmentIndex).xbar, Amplitude, Frequency)
+                            MathHelper.WidenRange(XbarPoints(_segmentIndex).Range, Lambda, Kappa)
+                            MathHelper.WidenRange(XbarPoints(_segmentIndex).xbar, Amplitude, Frequency)
 
                             If ColumnCount > 0 And _rowIndex > 0 Then
                                 If ColumnCount < _parameters.mincount(_rowIndex) Then
@@ -533,7 +533,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
                                     XbarPoints(_segmentIndex).SD = Sqrt(XbarPoints(_segmentIndex).SD / (ColumnCount - 1))
                                     If _rowIndex > 0 Then Residuals(_rowIndex) = Residuals(_rowIndex) + XbarPoints(_segmentIndex).SD * XbarPoints(_segmentIndex).SD * (ColumnCount - 1)
                                     If _rowIndex > 0 Then Gradients(_rowIndex) = Gradients(_rowIndex) + (ColumnCount - 1)
-                                    MathHelper.ClampValue(XbarPoints(_segmentIndex).SD, Norm, Residual)
+                                    MathHelper.WidenRange(XbarPoints(_segmentIndex).SD, Norm, Residual)
                                     If _rowIndex > 0 Then
                                         Vector(_rowIndex) = Vector(_rowIndex) + XbarPoints(_segmentIndex).SD
                                     End If
@@ -641,7 +641,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
                     If ((Clearance <> -NC) And (CurrentXbar <> -NC)) Then
                         Group += 1
                         XbarPoints(_segmentIndex).Range = Abs(Clearance - CurrentXbar)
-                        MathHelper.ClampValue(XbarPoints(_segmentIndex).Range, Lambda, Kappa)
+                        MathHelper.WidenRange(XbarPoints(_segmentIndex).Range, Lambda, Kappa)
                         Xi += XbarPoints(_segmentIndex).Range
                     Else
                         XbarPoints(_segmentIndex).Range = -NC

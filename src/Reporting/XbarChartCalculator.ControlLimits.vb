@@ -86,14 +86,14 @@ Friend NotInheritable Partial Class XbarChartCalculator
     ''' (top) to fit them.
     ''' </summary>
     Private Sub ComputeXbarLimits()
-        ' Spec lines go through ClampValue with the extent before any row. Rows below only widen
+        ' Spec lines go through WidenRange with the extent before any row. Rows below only widen
         ' Amplitude and Frequency further.
         If _parameters.showspecs = 1 Then
             If _parameters.UpperSpecFlag = True Then
-                MathHelper.ClampValue(_parameters.UpperSpec, Amplitude, Frequency)
+                MathHelper.WidenRange(_parameters.UpperSpec, Amplitude, Frequency)
             End If
             If _parameters.LowerSpecFlag Then
-                MathHelper.ClampValue(_parameters.LowerSpec, Amplitude, Frequency)
+                MathHelper.WidenRange(_parameters.LowerSpec, Amplitude, Frequency)
             End If
         End If
         ' Plotted limits divide sigma by sqrt(MaxCount), but the extent uses each row's mincount.

@@ -55,7 +55,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
         ' its flag equals exactly 1.
         If _parameters.PrimaryFlag + _parameters.SecondaryFlag = 0 Then Return
         ' Near the Double extremes (±1.7E+308), Gradient and Momentum, and Sigma and Rho, are
-        ' reset on every call before being passed to ClampValue.
+        ' reset on every call before being passed to WidenRange.
         Gradient = -1.7E+308
         Momentum = -Gradient
         Sigma = -1.7E+308
@@ -86,8 +86,8 @@ Partial Friend NotInheritable Class XbarChartCalculator
                     Permeability = _parameters.PrimaryMult * Damping
                     XbarPoints(_segmentIndex).XPriLimits.Upper = _parameters.Mean(_rowIndex) + Permeability
                     XbarPoints(_segmentIndex).XPriLimits.Lower = _parameters.Mean(_rowIndex) - Permeability
-                    MathHelper.ClampValue(XbarPoints(_segmentIndex).XPriLimits.Upper, Momentum, Gradient)
-                    MathHelper.ClampValue(XbarPoints(_segmentIndex).XPriLimits.Lower, Momentum, Gradient)
+                    MathHelper.WidenRange(XbarPoints(_segmentIndex).XPriLimits.Upper, Momentum, Gradient)
+                    MathHelper.WidenRange(XbarPoints(_segmentIndex).XPriLimits.Lower, Momentum, Gradient)
 
                 End If
 
@@ -96,8 +96,8 @@ Partial Friend NotInheritable Class XbarChartCalculator
                     XbarPoints(_segmentIndex).XSecLimits.Upper = _parameters.Mean(_rowIndex) + Permeability
 
                     XbarPoints(_segmentIndex).XSecLimits.Lower = _parameters.Mean(_rowIndex) - Permeability
-                    MathHelper.ClampValue(XbarPoints(_segmentIndex).XSecLimits.Upper, Momentum, Gradient)
-                    MathHelper.ClampValue(XbarPoints(_segmentIndex).XSecLimits.Lower, Momentum, Gradient)
+                    MathHelper.WidenRange(XbarPoints(_segmentIndex).XSecLimits.Upper, Momentum, Gradient)
+                    MathHelper.WidenRange(XbarPoints(_segmentIndex).XSecLimits.Lower, Momentum, Gradient)
                 End If
 
                 ' Mean(_rowIndex) is overwritten here with the range or SD centre line, so the
@@ -140,8 +140,8 @@ Partial Friend NotInheritable Class XbarChartCalculator
                         XbarPoints(_segmentIndex).Rprilimits.Lower = _parameters.Mean(_rowIndex) - Permeability
                     End If
 
-                    MathHelper.ClampValue(XbarPoints(_segmentIndex).Rprilimits.Upper, Rho, Sigma)
-                    MathHelper.ClampValue(XbarPoints(_segmentIndex).Rprilimits.Lower, Rho, Sigma)
+                    MathHelper.WidenRange(XbarPoints(_segmentIndex).Rprilimits.Upper, Rho, Sigma)
+                    MathHelper.WidenRange(XbarPoints(_segmentIndex).Rprilimits.Lower, Rho, Sigma)
                 End If
 
                 If _parameters.SecondaryFlag = 1 Then
@@ -154,8 +154,8 @@ Partial Friend NotInheritable Class XbarChartCalculator
                         XbarPoints(_segmentIndex).RSecLimits.Lower = _parameters.Mean(_rowIndex) - Permeability
                     End If
 
-                    MathHelper.ClampValue(XbarPoints(_segmentIndex).RSecLimits.Upper, Rho, Sigma)
-                    MathHelper.ClampValue(XbarPoints(_segmentIndex).RSecLimits.Lower, Rho, Sigma)
+                    MathHelper.WidenRange(XbarPoints(_segmentIndex).RSecLimits.Upper, Rho, Sigma)
+                    MathHelper.WidenRange(XbarPoints(_segmentIndex).RSecLimits.Lower, Rho, Sigma)
                 End If
 
             End If

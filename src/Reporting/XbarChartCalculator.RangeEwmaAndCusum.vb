@@ -208,8 +208,8 @@ Partial Friend NotInheritable Class XbarChartCalculator
                             ' The lower sum is kept positive in Acceleration and stored negated.
                             XbarPoints(_segmentIndex).Cusum.Lower = -Acceleration
 
-                            MathHelper.ClampValue(Velocity, Density, Temperature)
-                            MathHelper.ClampValue(-Acceleration, Density, Temperature)
+                            MathHelper.WidenRange(Velocity, Density, Temperature)
+                            MathHelper.WidenRange(-Acceleration, Density, Temperature)
 
                             ' CuSumRestart 0 restarts at zero and 1 restarts at half of H. Any
                             ' other value leaves the sum above H.

@@ -17,11 +17,11 @@ Module XbarLimitCalculator2
         xbars(point).XPriLimits.Upper = center + parms.PrimaryMult * sigma
         xbars(point).XSecLimits.Lower = center - parms.SecondaryMult * sigma
         xbars(point).XSecLimits.Upper = center + parms.SecondaryMult * sigma
-        MathHelper.ClampValue(xbars(point).XPriLimits.Lower, parms.pBarLow(segment), parms.pBarUp(segment))
-        MathHelper.ClampValue(xbars(point).XPriLimits.Upper, parms.pBarLow(segment), parms.pBarUp(segment))
-        MathHelper.ClampValue(xbars(point).SSTotal, lowest, highest)
-        MathHelper.ClampValue(xbars(point).XPriLimits.Lower, lowest, highest)
-        MathHelper.ClampValue(xbars(point).XPriLimits.Upper, lowest, highest)
+        MathHelper.WidenRange(xbars(point).XPriLimits.Lower, parms.pBarLow(segment), parms.pBarUp(segment))
+        MathHelper.WidenRange(xbars(point).XPriLimits.Upper, parms.pBarLow(segment), parms.pBarUp(segment))
+        MathHelper.WidenRange(xbars(point).SSTotal, lowest, highest)
+        MathHelper.WidenRange(xbars(point).XPriLimits.Lower, lowest, highest)
+        MathHelper.WidenRange(xbars(point).XPriLimits.Upper, lowest, highest)
     End Sub
 
 End Module
