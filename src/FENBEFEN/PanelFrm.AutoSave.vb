@@ -83,7 +83,7 @@ Partial Public NotInheritable Class PanelFrm
         For i = 1 To ReportSettings.ProcCount
             If ReportSettings.Procs(i).UseVariable <> 0 Then
                 ' Boxes are checked only when gwarnEMA is exactly 1. Missing entries are skipped.
-                If Not ReportSettings.checksave(i) Is Nothing Then CType(ReportSettings.checksave(i).GetSelectionCheckBox(), System.Windows.Forms.CheckBox).Checked = CBool(ReportSettings.gwarnEMA = 1)
+                If Not ReportSettings.Panels(i) Is Nothing Then CType(ReportSettings.Panels(i).GetSelectionCheckBox(), System.Windows.Forms.CheckBox).Checked = CBool(ReportSettings.gwarnEMA = 1)
             End If
         Next i
         ReportSettings.skipcheck = False

@@ -495,9 +495,9 @@ Partial Module BoxPlotRendering
 					
 					If .CustomLabel = 0 Then
 						thisLazy.Text = GLabUserLabel(GLab)
-						' For the Legend_Grouping_None group, a string-table suffix is appended to
+						' For the LegendGroupLimit group, a string-table suffix is appended to
 						' its label when higher groups exist.
-						If GLab = ReportSettings.Legend_Grouping_None And GroupMax > ReportSettings.Legend_Grouping_None Then
+						If GLab = ReportSettings.LegendGroupLimit And GroupMax > ReportSettings.LegendGroupLimit Then
 							thisLazy.Text = GLabUserLabel(GLab) & StringTable.GetString(433444)
 						End If
 					Else

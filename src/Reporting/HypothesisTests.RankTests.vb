@@ -35,7 +35,7 @@ Partial Module HypothesisTests
 
         For k1 = 1 To numGroups
             ' An oversized group exits with Faccept still 1.
-            If groupCounts(k1) > ReportSettings.fnblkdim Then Exit Sub
+            If groupCounts(k1) > ReportSettings.MaxGroupSize Then Exit Sub
             ' Empty groups are skipped, so their mean is never divided by zero.
             If groupCounts(k1) <= 0 Then Continue For
             groupCounts(0) = groupCounts(0) + groupCounts(k1)
@@ -184,7 +184,7 @@ Partial Module HypothesisTests
         rate = ne
 
         ' An empty group or an oversized total leaves result unchanged.
-        If ne > ReportSettings.fnblkdim Or groupCounts(group1) = 0 Or groupCounts(group2) = 0 Then Exit Sub
+        If ne > ReportSettings.MaxGroupSize Or groupCounts(group1) = 0 Or groupCounts(group2) = 0 Then Exit Sub
         ' G1 is the smaller group; equal sizes keep group1 as G1.
         If groupCounts(group1) <= groupCounts(group2) Then
             result.G1 = 1

@@ -5,7 +5,7 @@ Partial Friend NotInheritable Class RegressionReport2
 
    ''' <summary>
    ''' Writes the serial-correlation section: lag correlations for two result sets, then a
-   ''' Durbin-Watson table for each unless the row count exceeds ReportSettings.MaxDataValues.
+   ''' Durbin-Watson table for each unless the row count exceeds ReportSettings.MaxDurbinWatsonN.
    ''' </summary>
    Private Sub WriteSerialCorrelation()
       Call ReportPrinter.AddSectionEntry(154, 129, _sectionNumber, _sectionList)
@@ -62,13 +62,13 @@ Partial Friend NotInheritable Class RegressionReport2
       _printTarget.FirstSectionTitle = 1
       Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1167012), 0, _printTarget)
 
-      _analysis.DW.MaxN = ReportSettings.MaxDataValues
+      _analysis.DW.MaxN = ReportSettings.MaxDurbinWatsonN
 
       ' Too many rows: print the limit and the actual N, then leave the method. Both Durbin-Watson
       ' tables are skipped, not just the first.
       If _analysis.DW.MaxN < _analysis.N Then
          Call ReportPrinter.ApplyFormatting(_printTarget, 0, 0)
-         Call ReportPrinter.WriteCells(StringTable.GetString(953873) & CStr(ReportSettings.MaxDataValues) & StringTable.GetString(953978), 0, _printTarget)
+         Call ReportPrinter.WriteCells(StringTable.GetString(953873) & CStr(ReportSettings.MaxDurbinWatsonN) & StringTable.GetString(953978), 0, _printTarget)
          Call ReportPrinter.WriteCells(StringTable.GetString(954005), 0, _printTarget)
          Call ReportPrinter.WriteCells(StringTable.GetString(954163) & CStr(_analysis.N), 0, _printTarget)
          Call ReportPrinter.WriteBlankLine(_printTarget)

@@ -83,10 +83,10 @@ Partial Friend NotInheritable Class ReportBuilder24
 
         ' When N exceeds MaxN, this exits before ModelInitializer.Initialize runs, so no
         ' Durbin-Watson values are written, only the notes about the limit.
-        _modelResults.DW.MaxN = ReportSettings.TempInt
+        _modelResults.DW.MaxN = ReportSettings.MaxDurbinWatsonN
         If (_modelResults.DW.MaxN < _modelResults.N) Then
             ReportPrinter.ApplyFormatting(_header, 0, 0)
-            ReportPrinter.WriteCells(StringTable.GetString(953873) + CStr(ReportSettings.TempInt) + StringTable.GetString(953978), 0, _header)
+            ReportPrinter.WriteCells(StringTable.GetString(953873) + CStr(ReportSettings.MaxDurbinWatsonN) + StringTable.GetString(953978), 0, _header)
             ReportPrinter.WriteCells(StringTable.GetString(954005), 0, _header)
             ReportPrinter.WriteCells(StringTable.GetString(954163) + CStr(_modelResults.N), 0, _header)
             ReportPrinter.WriteBlankLine(_header)

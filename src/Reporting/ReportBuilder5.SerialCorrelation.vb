@@ -3,7 +3,7 @@ Partial Friend NotInheritable Class ReportBuilder5
 
     ''' <summary>
     ''' Writes the serial correlation table for lags 1 to 24 and then the Durbin-Watson test, which
-    ''' stops early when the sample exceeds ReportSettings.MaxRows_.
+    ''' stops early when the sample exceeds ReportSettings.MaxDurbinWatsonN.
     ''' </summary>
     Private Sub BuildLayout()
 
@@ -91,12 +91,12 @@ Partial Friend NotInheritable Class ReportBuilder5
         ReportPrinter.WriteSectionTitle(StringTable.GetString(769160), 0, _header) 'Durbin Watson test.
         ReportPrinter.WriteBlankLine(_header)
 
-        _model.DW.MaxN = ReportSettings.MaxRows_ 'Maximum number of rows to calculate
+        _model.DW.MaxN = ReportSettings.MaxDurbinWatsonN 'Maximum number of rows to calculate
         ' When the sample exceeds the row limit, the size message is printed and the method
         ' returns before CalcDurbinWatson, so no statistic or section breaks are written.
         If _model.DW.MaxN < _model.N Then
             ReportPrinter.ApplyFormatting(_header, 0, 0)
-            ReportPrinter.WriteCells(StringTable.GetString(953873) & ReportSettings.MaxRows_ & StringTable.GetString(953978), 0, _header)
+            ReportPrinter.WriteCells(StringTable.GetString(953873) & ReportSettings.MaxDurbinWatsonN & StringTable.GetString(953978), 0, _header)
             ReportPrinter.WriteCells(StringTable.GetString(954005), 0, _header)
             ReportPrinter.WriteCells(StringTable.GetString(954163) & _model.N, 0, _header)
             ReportPrinter.WriteBlankLine(_header)

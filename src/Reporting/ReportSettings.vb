@@ -403,12 +403,6 @@ Module ReportSettings
         End Get
     End Property
 
-    Public ReadOnly Property checksave As PanelFrm()
-        Get
-            Return PanelForms
-        End Get
-    End Property
-
     ''' <summary>Favourite procedures: slot 0 holds the count, the ids follow.</summary>
     Public FavoriteIds() As Integer = DocumentMaintenance.LoadIdList("Favorites")
 
@@ -945,43 +939,13 @@ Module ReportSettings
         End Get
     End Property
 
-    Public ReadOnly Property MaxDataValues As Integer
-        Get
-            Return DurbinWatsonMaxN
-        End Get
-    End Property
-
-    Public ReadOnly Property MaxRows_ As Integer
-        Get
-            Return DurbinWatsonMaxN
-        End Get
-    End Property
-
-    Public ReadOnly Property TempInt As Integer
-        Get
-            Return DurbinWatsonMaxN
-        End Get
-    End Property
-
     ''' <summary>The largest group an exact (enumerating) test takes.</summary>
     Public MaxGroupSize As Integer = 10000
-
-    Public ReadOnly Property fnblkdim As Integer
-        Get
-            Return MaxGroupSize
-        End Get
-    End Property
 
     Public MaxSteps As Integer = 50
 
     ''' <summary>The most groups a plot legend lists one by one; the last gets a trailing note.</summary>
     Public MaxLegendRows As Integer = 20
-
-    Public ReadOnly Property Legend_Grouping_None As Integer
-        Get
-            Return MaxLegendRows
-        End Get
-    End Property
 
     Public ReadOnly Property LegendGroupLimit As Integer
         Get
