@@ -83,7 +83,7 @@ Partial Module BoxPlotRendering
         'Initialize Variables
         Call bp.ClearStructures()
 
-        If FileHelper.GetLength(BoxParm.SPL.MetaFileName) <> 0 Then Call FileHelper.Convert(BoxParm.SPL.MetaFileName)
+        If FileHelper.GetLength(BoxParm.SPL.MetaFileName) <> 0 Then Call FileHelper.DeleteFile(BoxParm.SPL.MetaFileName)
 
         'Initialize Graphics Variables
         bp.ProcDataInputType = BoxParm.SPL.ProcDataInputType

@@ -66,13 +66,6 @@ Module FileHelper
     End Sub
 
     ''' <summary>
-    ''' Clears a picture file left from an earlier run, so the plot writes a fresh one.
-    ''' </summary>
-    Public Sub Convert(ByVal fileName As String)
-        DeleteFile(fileName)
-    End Sub
-
-    ''' <summary>
     ''' The size of a file in bytes; 0 when there is none.
     ''' </summary>
     Public Function GetLength(ByVal fileName As String) As Long
