@@ -24,18 +24,6 @@ Module AxisUtil
         Return MathHelper.LogToBase(value, logBaseId + 2)
     End Function
 
-    Function ScaleVariable(ByVal value As Double, ByVal scale As Integer, ByVal logBaseId As Integer) As Double
-        Return AxisScale(value, scale, logBaseId)
-    End Function
-
-    Function ConvertToLogShift(ByVal value As Double, ByVal scale As Integer, ByVal logBaseId As Integer) As Double
-        Return AxisScale(value, scale, logBaseId)
-    End Function
-
-    Function ToWorldValue(ByVal value As Double, ByVal scale As Integer, ByVal logBaseId As Integer) As Double
-        Return AxisScale(value, scale, logBaseId)
-    End Function
-
     ''' <summary>The alpha (0 to 255) of a transparency in percent: 0 % is opaque.</summary>
     Function ToTransparency(ByVal transparency As Double) As Integer
         Dim percent As Double = Math.Min(Math.Max(transparency, 0), 100)

@@ -413,7 +413,7 @@ Partial Module BoxPlotRendering
         For i As Integer = 1 To Math.Min(bp.ExtraSymbols.NumRefs, bp.ExtraSymbols.Ref.Length - 1)
             With bp.ExtraSymbols.Ref(i)
                 If .Active = 0 OrElse Not IsNumeric(.LocationY) Then Continue For
-                MathHelper.WidenRange(AxisUtil.ConvertToLogShift(CDbl(.LocationY), axis.Scale, axis.LogBaseId), minValue, maxValue)
+                MathHelper.WidenRange(AxisUtil.AxisScale(CDbl(.LocationY), axis.Scale, axis.LogBaseId), minValue, maxValue)
             End With
         Next
     End Sub

@@ -261,7 +261,7 @@ Partial Module BoxPlotRendering
                                 ' IndexStore keeps the axis-scaled Y per observation for the
                                 ' unique-value count and ranking below. NumTempStore keeps the
                                 ' group number at the same index.
-                                IndexStore(CountY) = AxisUtil.ScaleVariable(YValue, bp.Axis(bp.Meta.LoNum).Scale, bp.Axis(bp.Meta.LoNum).LogBaseId)
+                                IndexStore(CountY) = AxisUtil.AxisScale(YValue, bp.Axis(bp.Meta.LoNum).Scale, bp.Axis(bp.Meta.LoNum).LogBaseId)
                                 NumTempStore(CountY) = BoxParm.XYData(z).Group
 
                                 With BoxData(CountY)
@@ -272,7 +272,7 @@ Partial Module BoxPlotRendering
                                     .Grp2 = BoxParm.XYData(z).Grp2
                                     .F = BoxParm.XYData(z).F
                                     .Text = BoxParm.XYData(z).Text
-                                    .YScaled = AxisUtil.ScaleVariable(.Y, bp.Axis(bp.Meta.LoNum).Scale, bp.Axis(bp.Meta.LoNum).LogBaseId)
+                                    .YScaled = AxisUtil.AxisScale(.Y, bp.Axis(bp.Meta.LoNum).Scale, bp.Axis(bp.Meta.LoNum).LogBaseId)
 
                                     Select Case BoxParm.SPL.ProcDataInputType
                                         ' Only the HiLo input types carry error values. NoError

@@ -108,7 +108,7 @@ Namespace Reporting
             For i = 1 To BoxPlot.PD.N
                 ' Values are moved onto the axis scale before ranking, so the order matches the
                 ' plotted scale.
-                XArr(i) = AxisUtil.ConvertToLogShift(XYData(i).Y, BoxPlot.Axis(BoxPlot.Meta.LoNum).Scale, BoxPlot.Axis(BoxPlot.Meta.LoNum).LogBaseId)
+                XArr(i) = AxisUtil.AxisScale(XYData(i).Y, BoxPlot.Axis(BoxPlot.Meta.LoNum).Scale, BoxPlot.Axis(BoxPlot.Meta.LoNum).LogBaseId)
             Next i
 
             Call ArraySorter.RankIndices(BoxPlot.PD.N, XArr, OrigI)
@@ -156,7 +156,7 @@ Namespace Reporting
             ReDim TextArr(BoxPlot.PD.N)
 
             For i = 1 To BoxPlot.PD.N
-                XArr(i) = AxisUtil.ConvertToLogShift(XYData(i).Y, BoxPlot.Axis(BoxPlot.Meta.LoNum).Scale, BoxPlot.Axis(BoxPlot.Meta.LoNum).LogBaseId)
+                XArr(i) = AxisUtil.AxisScale(XYData(i).Y, BoxPlot.Axis(BoxPlot.Meta.LoNum).Scale, BoxPlot.Axis(BoxPlot.Meta.LoNum).LogBaseId)
             Next i
 
             'new to make the error bars right
@@ -166,20 +166,20 @@ Namespace Reporting
                 ' with delta 2 gives 12 and 8 before scale conversion.
                 Case _UserErrorInputType.None
                     For i = 1 To BoxPlot.PD.N
-                        XYULimArr(i) = AxisUtil.ConvertToLogShift(XYData(i).Y + XYData(i).ErrY.UserDelta, BoxPlot.Axis(BoxPlot.Meta.LoNum).Scale, BoxPlot.Axis(BoxPlot.Meta.LoNum).LogBaseId)
-                        XYLLimArr(i) = AxisUtil.ConvertToLogShift(XYData(i).Y - XYData(i).ErrY.UserDelta, BoxPlot.Axis(BoxPlot.Meta.LoNum).Scale, BoxPlot.Axis(BoxPlot.Meta.LoNum).LogBaseId)
+                        XYULimArr(i) = AxisUtil.AxisScale(XYData(i).Y + XYData(i).ErrY.UserDelta, BoxPlot.Axis(BoxPlot.Meta.LoNum).Scale, BoxPlot.Axis(BoxPlot.Meta.LoNum).LogBaseId)
+                        XYLLimArr(i) = AxisUtil.AxisScale(XYData(i).Y - XYData(i).ErrY.UserDelta, BoxPlot.Axis(BoxPlot.Meta.LoNum).Scale, BoxPlot.Axis(BoxPlot.Meta.LoNum).LogBaseId)
                     Next i
                 Case _UserErrorInputType.Delta
                     For i = 1 To BoxPlot.PD.N
-                        XYULimArr(i) = AxisUtil.ConvertToLogShift(XYData(i).Y + XYData(i).ErrY.UserDelta, BoxPlot.Axis(BoxPlot.Meta.LoNum).Scale, BoxPlot.Axis(BoxPlot.Meta.LoNum).LogBaseId)
-                        XYLLimArr(i) = AxisUtil.ConvertToLogShift(XYData(i).Y - XYData(i).ErrY.UserDelta, BoxPlot.Axis(BoxPlot.Meta.LoNum).Scale, BoxPlot.Axis(BoxPlot.Meta.LoNum).LogBaseId)
+                        XYULimArr(i) = AxisUtil.AxisScale(XYData(i).Y + XYData(i).ErrY.UserDelta, BoxPlot.Axis(BoxPlot.Meta.LoNum).Scale, BoxPlot.Axis(BoxPlot.Meta.LoNum).LogBaseId)
+                        XYLLimArr(i) = AxisUtil.AxisScale(XYData(i).Y - XYData(i).ErrY.UserDelta, BoxPlot.Axis(BoxPlot.Meta.LoNum).Scale, BoxPlot.Axis(BoxPlot.Meta.LoNum).LogBaseId)
                     Next i
                 ' Bounds take the user's upper and lower values directly. Any other input type
                 ' leaves both limit arrays at the zeros set by ReDim.
                 Case _UserErrorInputType.Bounds
                     For i = 1 To BoxPlot.PD.N
-                        XYULimArr(i) = AxisUtil.ConvertToLogShift(XYData(i).ErrY.UserUpperBound, BoxPlot.Axis(BoxPlot.Meta.LoNum).Scale, BoxPlot.Axis(BoxPlot.Meta.LoNum).LogBaseId)
-                        XYLLimArr(i) = AxisUtil.ConvertToLogShift(XYData(i).ErrY.UserLowerBound, BoxPlot.Axis(BoxPlot.Meta.LoNum).Scale, BoxPlot.Axis(BoxPlot.Meta.LoNum).LogBaseId)
+                        XYULimArr(i) = AxisUtil.AxisScale(XYData(i).ErrY.UserUpperBound, BoxPlot.Axis(BoxPlot.Meta.LoNum).Scale, BoxPlot.Axis(BoxPlot.Meta.LoNum).LogBaseId)
+                        XYLLimArr(i) = AxisUtil.AxisScale(XYData(i).ErrY.UserLowerBound, BoxPlot.Axis(BoxPlot.Meta.LoNum).Scale, BoxPlot.Axis(BoxPlot.Meta.LoNum).LogBaseId)
                     Next i
             End Select
 
@@ -283,11 +283,11 @@ Namespace Reporting
                                 j = 2 : k = 0 'y,x
                             End If
                             With BoxPlot.Axis(j)
-                                X = AxisUtil.ConvertToLogShift(CDbl(BoxPlot.ExtraSymbols.Ref(i).LocationX), .Scale, .LogBaseId)
+                                X = AxisUtil.AxisScale(CDbl(BoxPlot.ExtraSymbols.Ref(i).LocationX), .Scale, .LogBaseId)
                                 PlotX = PlotMath.PointToPlotCoord(X, X, .Intercept, .Slope)
                             End With
                             With BoxPlot.Axis(k)
-                                Y = AxisUtil.ConvertToLogShift(CDbl(BoxPlot.ExtraSymbols.Ref(i).LocationY), .Scale, .LogBaseId)
+                                Y = AxisUtil.AxisScale(CDbl(BoxPlot.ExtraSymbols.Ref(i).LocationY), .Scale, .LogBaseId)
                                 PlotY = PlotMath.PointToPlotCoord(Y, Y, .Intercept, .Slope)
                             End With
                             ' When rotated, the converted values are passed in the opposite order.

@@ -127,8 +127,8 @@ Partial Module HistogramDefinitions
             hp.Edges(hp.NumUniques) = hp.U(hp.NumUniques) + half
             Exit Sub
         End If
-        Dim low As Double = AxisUtil.ScaleVariable(axis.Ref.DataMin, axis.Scale, axis.LogBaseId)
-        Dim high As Double = AxisUtil.ScaleVariable(axis.Ref.DataMax, axis.Scale, axis.LogBaseId)
+        Dim low As Double = AxisUtil.AxisScale(axis.Ref.DataMin, axis.Scale, axis.LogBaseId)
+        Dim high As Double = AxisUtil.AxisScale(axis.Ref.DataMax, axis.Scale, axis.LogBaseId)
         Dim count As Integer = If(hp.Histo.BinCountIn > 0, hp.Histo.BinCountIn, CInt(Math.Ceiling(Math.Log(Math.Max(n, 1), 2) + 1)))
         hp.Edges = BinEdges(Math.Min(low, high), Math.Max(low, high), count, If(hp.Histo.BinUnitType <> 0, hp.Histo.BinUnitIn, 0))
     End Sub

@@ -573,8 +573,8 @@ Namespace Reporting
                     ' Valid is 0 or 1, so the product is nonzero only for an active reference with
                     ' numeric X and Y.
                     If .Active * .Valid Then
-                        xWorld = AxisUtil.ToWorldValue(CDbl(plot.ExtraSymbols.Ref(symbolIndex).LocationX), plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-                        yWorld = AxisUtil.ToWorldValue(CDbl(plot.ExtraSymbols.Ref(symbolIndex).LocationY), plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+                        xWorld = AxisUtil.AxisScale(CDbl(plot.ExtraSymbols.Ref(symbolIndex).LocationX), plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+                        yWorld = AxisUtil.AxisScale(CDbl(plot.ExtraSymbols.Ref(symbolIndex).LocationY), plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
 
                         xPixel = PlotMath.WorldToPixel(xWorld, xWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
                         yPixel = PlotMath.WorldToPixel(yWorld, yWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
@@ -678,8 +678,8 @@ Namespace Reporting
                     If worker.CancellationPending Then Exit Sub
                 End If
                 With points(rowIndex)
-                    xValue = AxisUtil.ToWorldValue(.X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-                    yValue = AxisUtil.ToWorldValue(.Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+                    xValue = AxisUtil.AxisScale(.X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+                    yValue = AxisUtil.AxisScale(.Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
 
                     group = Math.Abs(.Group)
                 End With
@@ -730,10 +730,10 @@ Namespace Reporting
             '*********************************************************************************
             'set up where the min radius is
 
-            yMinWorld = AxisUtil.ToWorldValue(plot.Axis(0).Ref.Minimum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
-            xMinWorld = AxisUtil.ToWorldValue(plot.Axis(2).Ref.Minimum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-            yMaxWorld = AxisUtil.ToWorldValue(plot.Axis(0).Ref.Maximum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
-            xMaxWorld = AxisUtil.ToWorldValue(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+            yMinWorld = AxisUtil.AxisScale(plot.Axis(0).Ref.Minimum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+            xMinWorld = AxisUtil.AxisScale(plot.Axis(2).Ref.Minimum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+            yMaxWorld = AxisUtil.AxisScale(plot.Axis(0).Ref.Maximum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+            xMaxWorld = AxisUtil.AxisScale(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
             yMinPixel = PlotMath.WorldToPixel(yMinWorld, yMinWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
             yMaxPixel = PlotMath.WorldToPixel(yMaxWorld, yMaxWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
             xMinPixel = PlotMath.WorldToPixel(xMinWorld, xMinWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
@@ -1219,8 +1219,8 @@ Namespace Reporting
                     If worker.CancellationPending Then Exit Sub
                 End If
                 With points(rowIndex)
-                    xValue = AxisUtil.ToWorldValue(.X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-                    yValue = AxisUtil.ToWorldValue(.Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+                    xValue = AxisUtil.AxisScale(.X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+                    yValue = AxisUtil.AxisScale(.Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
                     group = Math.Abs(.Group)
                 End With
                 If group = 0 Then group = 1
@@ -1273,10 +1273,10 @@ Namespace Reporting
                 Exit Sub
             End If
 
-            yMinWorld = AxisUtil.ToWorldValue(plot.Axis(0).Ref.Minimum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
-            xMinWorld = AxisUtil.ToWorldValue(plot.Axis(2).Ref.Minimum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-            yMaxWorld = AxisUtil.ToWorldValue(plot.Axis(0).Ref.Maximum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
-            xMaxWorld = AxisUtil.ToWorldValue(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+            yMinWorld = AxisUtil.AxisScale(plot.Axis(0).Ref.Minimum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+            xMinWorld = AxisUtil.AxisScale(plot.Axis(2).Ref.Minimum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+            yMaxWorld = AxisUtil.AxisScale(plot.Axis(0).Ref.Maximum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+            xMaxWorld = AxisUtil.AxisScale(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
 
             yMinPixel = PlotMath.WorldToPixel(yMinWorld, yMinWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
             yMaxPixel = PlotMath.WorldToPixel(yMaxWorld, yMaxWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
@@ -1470,8 +1470,8 @@ Namespace Reporting
                 End If
 
                 With points(rowIndex)
-                    xValue = AxisUtil.ToWorldValue(.X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-                    yValue = AxisUtil.ToWorldValue(.Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+                    xValue = AxisUtil.AxisScale(.X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+                    yValue = AxisUtil.AxisScale(.Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
                     group = Math.Abs(.Group)
                 End With
                 If group = 0 Then group = 1
@@ -1504,10 +1504,10 @@ Namespace Reporting
                 Exit Sub
             End If
 
-            yMinWorld = AxisUtil.ToWorldValue(plot.Axis(0).Ref.Minimum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
-            xMinWorld = AxisUtil.ToWorldValue(plot.Axis(2).Ref.Minimum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-            yMaxWorld = AxisUtil.ToWorldValue(plot.Axis(0).Ref.Maximum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
-            xMaxWorld = AxisUtil.ToWorldValue(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+            yMinWorld = AxisUtil.AxisScale(plot.Axis(0).Ref.Minimum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+            xMinWorld = AxisUtil.AxisScale(plot.Axis(2).Ref.Minimum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+            yMaxWorld = AxisUtil.AxisScale(plot.Axis(0).Ref.Maximum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+            xMaxWorld = AxisUtil.AxisScale(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
             yMinPixel = PlotMath.WorldToPixel(yMinWorld, yMinWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
             yMaxPixel = PlotMath.WorldToPixel(yMaxWorld, yMaxWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
             xMinPixel = PlotMath.WorldToPixel(xMinWorld, xMinWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
