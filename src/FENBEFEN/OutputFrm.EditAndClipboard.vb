@@ -68,7 +68,7 @@ Partial Public NotInheritable Class OutputFrm
 
         ' Save image from the collection
         Dim SaveSettings As New TXTextControl.SaveSettings
-        SaveSettings.ImageSavePath = ReportSettings.CurrDir & StringTable.GetString(162435)
+        SaveSettings.ImageSavePath = ReportSettings.TempFolder & StringTable.GetString(162435)
 
         Dim Str As String = ReportSettings.TempDir & "\COGAF"
         textControl1.Save(Str, StreamType.RichTextFormat, SaveSettings)
@@ -165,7 +165,7 @@ Partial Public NotInheritable Class OutputFrm
                     ' Build a graph from the exported image file
                     Image_ = New TXTextControl.Image()
                     Image_.FilterIndex = 0
-                    Image_.FileName = ReportSettings.CurrDir & "\COGAF"
+                    Image_.FileName = ReportSettings.TempFolder & "\COGAF"
                     ' Restores the scaling stored by ExportImageForClipboard.
                     Image_.VerticalScaling = _totalPages
                     Image_.HorizontalScaling = _currentPageIndex

@@ -65,9 +65,9 @@ Partial Friend NotInheritable Class ReportBuilder24
         For _rowIndex = 1 To 8
             ReportPrinter.Invoke(_rowIndex, DecimalPlaces, ValueFormatter.FormatValue(_modelResults.Mat.SerialCorr(_rowIndex), _modelResults.Fmt(2)), DecimalPlaces, _rowIndex + 8, DecimalPlaces, ValueFormatter.FormatValue(_modelResults.Mat.SerialCorr(_rowIndex + 8), _modelResults.Fmt(2)), DecimalPlaces, _rowIndex + 16, DecimalPlaces, ValueFormatter.FormatValue(_modelResults.Mat.SerialCorr(_rowIndex + 16), _modelResults.Fmt(2)), DecimalPlaces, _header)
         Next _rowIndex
-        ' ErrorBar stays as the limit when no non-missing residuals exist, so the square root of
+        ' SerialCorrelationCutoff stays as the limit when no non-missing residuals exist, so the square root of
         ' zero is never divided into.
-        _defaultValue = ReportSettings.ErrorBar
+        _defaultValue = ReportSettings.SerialCorrelationCutoff
         If (_modelResults.NumNoMissResid > 0) Then
             ' The limit is 2/sqrt(n). For example, 100 residuals give 0.2.
             _defaultValue = ValueFormatter.FormatValue(2.0 / Math.Sqrt(_modelResults.NumNoMissResid), _modelResults.Fmt(2))

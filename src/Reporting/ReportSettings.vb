@@ -324,7 +324,6 @@ Module ReportSettings
     Public ReadOnly TempDirectory As String = TempFolder
     Public ReadOnly OutputPath As String = TempFolder
     Public ReadOnly dropboxLocation As String = TempFolder
-    Public ReadOnly CurrDir As String = TempFolder
     Public ReadOnly TempExtension As String = ".tmp"
 
 #End Region
@@ -675,12 +674,6 @@ Module ReportSettings
     End Property
 
     Public ReadOnly Property SerialCorrelationCutoff As String
-        Get
-            Return ValueNotAvailable
-        End Get
-    End Property
-
-    Public ReadOnly Property ErrorBar As String
         Get
             Return ValueNotAvailable
         End Get
