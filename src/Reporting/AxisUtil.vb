@@ -25,13 +25,9 @@ Module AxisUtil
     End Function
 
     ''' <summary>The alpha (0 to 255) of a transparency in percent: 0 % is opaque.</summary>
-    Function ToTransparency(ByVal transparency As Double) As Integer
+    Function TransparencyToAlpha(ByVal transparency As Double) As Integer
         Dim percent As Double = Math.Min(Math.Max(transparency, 0), 100)
         Return CInt(255 * (100 - percent) / 100)
-    End Function
-
-    Function TransparencyToAlpha(ByVal transparency As Double) As Integer
-        Return ToTransparency(transparency)
     End Function
 
     ''' <summary>
@@ -102,10 +98,6 @@ Module AxisUtil
         SyncAxes(first, second)
     End Sub
 
-    Sub Swap(ByRef first As ScatterPlots.AxisParmsType, ByRef second As ScatterPlots.AxisParmsType)
-        SyncAxes(first, second)
-    End Sub
-
     ''' <summary>True when value lies between the two bounds, in either order.</summary>
     Function CheckBounds(ByVal value As Integer, ByVal bound1 As Integer, ByVal bound2 As Integer) As Boolean
         Return value >= Math.Min(bound1, bound2) AndAlso value <= Math.Max(bound1, bound2)
@@ -155,10 +147,6 @@ Module AxisUtil
         Catch ex As Exception When TypeOf ex Is ArgumentException OrElse TypeOf ex Is Runtime.InteropServices.ExternalException
             Return Nothing
         End Try
-    End Function
-
-    Function GetMetaImage(ByVal fileName As String) As Metafile
-        Return CreateMetafile(fileName)
     End Function
 
     Function NewMetafile(ByVal fileName As String) As Metafile
@@ -215,7 +203,7 @@ Module AxisUtil
         If alignment = 1 AndAlso width > textWidth Then x += (width - textWidth) / 2
         Dim angle As Integer = 0
         If text.Rotation IsNot Nothing Then angle = text.Rotation(text.LayType)
-        Using font As Font = PlotMath.TextFont(text.Font), brush As New SolidBrush(Color.FromArgb(ToTransparency(text.Transparency), Color.FromArgb(text.Color)))
+        Using font As Font = PlotMath.TextFont(text.Font), brush As New SolidBrush(Color.FromArgb(TransparencyToAlpha(text.Transparency), Color.FromArgb(text.Color)))
             Dim state As Drawing2D.GraphicsState = g.Save()
             g.TranslateTransform(x, y)
             If angle = 3 OrElse angle = 90 Then

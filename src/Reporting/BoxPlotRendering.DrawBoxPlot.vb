@@ -152,7 +152,7 @@ Partial Module BoxPlotRendering
         aBoxLong = bp.Meta.iX
         aBoxNum = bp.Meta.iY
 
-        Using MFile As Metafile = AxisUtil.GetMetaImage(bp.MFName)
+        Using MFile As Metafile = AxisUtil.CreateMetafile(bp.MFName)
             If IsNothing(MFile) Then Exit Sub
 
             Using g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(MFile)
@@ -164,8 +164,8 @@ Partial Module BoxPlotRendering
 
                 ' These pair each group axis with the numeric axis it crosses (the slots chosen by
                 ' the orientation), so they must run after the Meta slot assignments above.
-                Call AxisUtil.Swap(bp.Axis(bp.Meta.HiGrp), bp.Axis(bp.Meta.LoNum))
-                Call AxisUtil.Swap(bp.Axis(bp.Meta.LoGrp), bp.Axis(bp.Meta.HiNum))
+                Call AxisUtil.SyncAxes(bp.Axis(bp.Meta.HiGrp), bp.Axis(bp.Meta.LoNum))
+                Call AxisUtil.SyncAxes(bp.Axis(bp.Meta.LoGrp), bp.Axis(bp.Meta.HiNum))
 
                 Call AxisDrawer.CopyAxisParameters(bp.Meta.HiGrp, bp.Axis(bp.Meta.HiGrp))
                 Call AxisDrawer.CopyAxisParameters(bp.Meta.LoGrp, bp.Axis(bp.Meta.LoGrp))

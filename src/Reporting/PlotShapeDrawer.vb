@@ -72,7 +72,7 @@ Module PlotShapeDrawer
         Dim fill As ScatterPlots.FillStructure = fills.Group(0).Fill
         fill.Bounds = bounds
         Dim brush As Brush = Nothing
-        PlotWriter2.SetBgFillBrush(AxisUtil.ToTransparency(transparency), 1, fill, brush)
+        PlotWriter2.SetBgFillBrush(AxisUtil.TransparencyToAlpha(transparency), 1, fill, brush)
         Using brush
             g.FillRectangle(brush, bounds)
         End Using
@@ -117,7 +117,7 @@ Module PlotShapeDrawer
         If bounds.Height <= 0 Then bounds.Height = 1
         fill.Bounds = bounds
         Dim brush As Brush = Nothing
-        PlotWriter2.SetBgFillBrush(AxisUtil.ToTransparency(line.Transparency), 1, fill, brush)
+        PlotWriter2.SetBgFillBrush(AxisUtil.TransparencyToAlpha(line.Transparency), 1, fill, brush)
         Dim pen As New Pen(brush, Math.Max(line.Style.Width, 1))
         brush.Dispose()
         PlotWriter2.SetLineStyle(line.Style.Pattern.PatternChoice, pen)
@@ -255,12 +255,12 @@ Module PlotShapeDrawer
         fill.Bounds = New RectangleF(x - radius, y - radius, 2 * radius, 2 * radius)
         Using path As GraphicsPath = SymbolPath(symbol.Shape.Value, x, y, radius)
             Dim brush As Brush = Nothing
-            PlotWriter2.SetBgFillBrush(AxisUtil.ToTransparency(symbol.FillTransparency), 0, fill, brush)
+            PlotWriter2.SetBgFillBrush(AxisUtil.TransparencyToAlpha(symbol.FillTransparency), 0, fill, brush)
             Using brush
                 g.FillPath(brush, path)
             End Using
             If symbol.BorderWidth > 0 Then
-                Using pen As New Pen(Color.FromArgb(AxisUtil.ToTransparency(symbol.BorderColorTransparency), symbol.BorderColor), CSng(symbol.BorderWidth))
+                Using pen As New Pen(Color.FromArgb(AxisUtil.TransparencyToAlpha(symbol.BorderColorTransparency), symbol.BorderColor), CSng(symbol.BorderWidth))
                     g.DrawPath(pen, path)
                 End Using
             End If
