@@ -217,7 +217,7 @@ Namespace FENBEFEN
                 ' Every 1000 rows, messages are pumped and progress is posted so the window stays
                 ' responsive on large sheets.
                 If Row Mod 1000 = 0 Then
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                     NoteWriter.AppendText(AnalysisPanel.RichTextBox_Notes, StringTable.GetString(570922) & Row)
                 End If
                 If FilterEngine.IsRowAllowed(Row) Then
@@ -398,7 +398,7 @@ Namespace FENBEFEN
 
             ' The matrix prints before the row and column listings. Option 14 controls the matrix
             ' and option 13 controls both listings.
-            If Me.OptionTable(14).ParagraphValues(0) <> 0 Then Outmatrix3()
+            If Me.OptionTable(14).ParagraphValues(0) <> 0 Then WriteCostMatrix()
             If Me.OptionTable(13).ParagraphValues(0) <> 0 Then
                 ModelDiagnostics()
                 PredictedValues()
@@ -454,12 +454,12 @@ ShowError:
                     ReportPrinter.ApplyFormatting(ReportSection, 1, 1)
                     Select Case Response
                         Case 0
-                            ReportPrinter.WriteTitle2(StringTable.GetString(910726), 0, ReportSection)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(910726), 0, ReportSection)
                             ReportPrinter.WriteBlankLine(ReportSection)
                             ReportPrinter.WriteCells(StringTable.GetString(556896), 0, StringTable.GetString(910807), 0, StringTable.GetString(893770), 0, ReportSection)
                             ReportPrinter.WriteCells(StringTable.GetString(910824), 0, StringTable.GetString(910837), 0, StringTable.GetString(846519), 0, ReportSection)
                         Case 1
-                            ReportPrinter.WriteTitle2(StringTable.GetString(910846), 0, ReportSection)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(910846), 0, ReportSection)
                             ReportPrinter.WriteBlankLine(ReportSection)
                             ReportPrinter.WriteCells(StringTable.GetString(556896), 0, StringTable.GetString(910807), 0, StringTable.GetString(893770), 0, ReportSection)
                             ReportPrinter.WriteCells(StringTable.GetString(910824), 0, StringTable.GetString(910837), 0, StringTable.GetString(846519), 0, ReportSection)
@@ -524,12 +524,12 @@ ShowError:
                     ReportPrinter.ApplyFormatting(ReportSection, 1, 1)
                     Select Case Response
                         Case 0
-                            ReportPrinter.WriteTitle2(StringTable.GetString(911014), 0, ReportSection)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(911014), 0, ReportSection)
                             ReportPrinter.WriteBlankLine(ReportSection)
                             ReportPrinter.WriteCells(StringTable.GetString(893770), 0, StringTable.GetString(910807), 0, StringTable.GetString(893770), 0, ReportSection)
                             ReportPrinter.WriteCells(StringTable.GetString(910837), 0, StringTable.GetString(910824), 0, StringTable.GetString(846519), 0, ReportSection)
                         Case 1
-                            ReportPrinter.WriteTitle2(StringTable.GetString(911101), 0, ReportSection)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(911101), 0, ReportSection)
                             ReportPrinter.WriteBlankLine(ReportSection)
                             ReportPrinter.WriteCells(StringTable.GetString(893770), 0, StringTable.GetString(910807), 0, StringTable.GetString(893770), 0, ReportSection)
                             ReportPrinter.WriteCells(StringTable.GetString(910837), 0, StringTable.GetString(910824), 0, StringTable.GetString(846519), 0, ReportSection)
@@ -571,7 +571,7 @@ ShowError:
         ''' Prints the cost matrix A for the accepted rows and the NumVar columns, headed by the
         ''' column variable names.
         ''' </summary>
-        Private Sub Outmatrix3()
+        Private Sub WriteCostMatrix()
             Dim F As MatrixPrinter.MatPrintType
             Dim ColTitles() As String
             Dim Col As Integer

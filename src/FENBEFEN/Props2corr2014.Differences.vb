@@ -9,7 +9,7 @@ Partial Public NotInheritable Class Props2corr2014
     ''' report: each chosen test result (EighthStat, NinthStat) with its estimate, confidence
     ''' limits, probability and decision. Nothing is written when neither is chosen.
     ''' </summary>
-    Private Sub ApplyLayout2()
+    Private Sub WriteDifferenceTests()
         If (_cellRow.OptionFive Or _cellRow.OptionSix) = 0 Then Exit Sub
         ReportSettings.PageLayout.OutputWidth = 6
         _document.TitleRuler = _rulers(2)
@@ -17,7 +17,7 @@ Partial Public NotInheritable Class Props2corr2014
         ReportPrinter.ApplyTabStops(_rulers(13), _document)
         ReportPrinter.ApplyFormatting(_document, 1, 1)
         _document.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(_cellRow.HeadingText, 0, _document)
+        ReportPrinter.WriteSectionTitle(_cellRow.HeadingText, 0, _document)
         ReportPrinter.ApplyFormatting(_document, 0, 0)
         Dim chosen() As Integer = {_cellRow.OptionFive, _cellRow.OptionSix}
         Dim results() As PrintRecords.StatResult = {_cellRow.EighthStat, _cellRow.NinthStat}

@@ -30,7 +30,7 @@ Module DistributionEstimators
                     fit.ActualConfidence = prob
                 Next
             Case 8
-                upper = CInt(fit.N)
+                upper = fit.N
                 target = 1 - fit.Alpha
                 For k = 1 To upper
                     count = fit.N - k
@@ -44,7 +44,7 @@ Module DistributionEstimators
                     fit.ActualConfidence = prob
                 Next
             Case 9
-                upper = CInt(fit.N)
+                upper = fit.N
                 target = 1 - fit.Alpha
                 ' Scans from the top rank down, and here BreakPoint is k itself, not k - 1.
                 For k = upper To 1 Step -1
@@ -158,7 +158,7 @@ Module DistributionEstimators
         ' The message is built and returned through message either way; only a printFlag of 0
         ' writes the title.
         If printFlag = 0 Then
-            ReportPrinter.WriteTitle2(message, 0, headingType)
+            ReportPrinter.WriteSectionTitle(message, 0, headingType)
         End If
     End Sub
 
@@ -303,10 +303,10 @@ Module DistributionEstimators
             End If
         Next
         locationNumerator *= input.SampleSize
-        locationDenominator *= MathHelper.ComputeLength(1, locationDenominator - 1)
+        locationDenominator *= MathHelper.Max(1, locationDenominator - 1)
         locationSpread = input.LocationTuning * scale * Math.Sqrt(locationNumerator / locationDenominator)
         scaleNumerator *= input.SampleSize
-        scaleDenominator *= MathHelper.ComputeLength(1, scaleDenominator - 1)
+        scaleDenominator *= MathHelper.Max(1, scaleDenominator - 1)
         scaleSpread = input.ScaleTuning * scale * Math.Sqrt(scaleNumerator / scaleDenominator)
         pass = 0
         pass = pass + 1
@@ -373,7 +373,7 @@ Module DistributionEstimators
                 finalDenominator += oneMinus * (1 - 5 * uSquared)
             End If
         Next
-        finalDenominator *= MathHelper.ComputeLength(1, finalDenominator - 1)
+        finalDenominator *= MathHelper.Max(1, finalDenominator - 1)
         finalSpread = input.LocationTuning * locationSpread * Math.Sqrt(finalNumerator / finalDenominator)
         ' The spreads combine in quadrature: 3 and 4 give 5.
         variance = finalSpread * finalSpread + scaleSpread * scaleSpread
@@ -685,7 +685,7 @@ Module DistributionEstimators
         scaled = highIndex - lowIndex + 1
         ' The tolerance term applies only when scaled is zero, because Sign is then 0; otherwise
         ' it adds nothing.
-        scaled = 10 * MathHelper.RoundValue(Math.Abs(scaled) + (1 - Math.Abs(Math.Sign(scaled))) * tolerance)
+        scaled = 10 * MathHelper.CommonLog(Math.Abs(scaled) + (1 - Math.Abs(Math.Sign(scaled))) * tolerance)
         lineLimit = CInt(TruncateWithTolerance(scaled, tolerance))
         ' At most 20 stem rows, so the 200 rows leave ample room for the header, outlier and unit
         ' rows.
@@ -699,7 +699,7 @@ Module DistributionEstimators
             lineCount = lineCount + 3
             rows(lineCount).Depth = StringTable.GetString(1336712)
         Else
-            scaled = MathHelper.RoundValue(Math.Abs(rawStep) + (1 - Math.Abs(Math.Sign(rawStep))) * tolerance)
+            scaled = MathHelper.CommonLog(Math.Abs(rawStep) + (1 - Math.Abs(Math.Sign(rawStep))) * tolerance)
             exponent = CInt(Int(scaled + tolerance))
             unit = 10 ^ exponent
             stepMultiple = rawStep / unit

@@ -59,7 +59,7 @@ Module LifeTableCalculator
         For randIndex = 2 To kmData.NMC
             If randIndex Mod 10 = 0 Then
                 NoteWriter.AppendText(panel.RichTextBox_Notes, StringTable.GetString(1087690) & randIndex)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
             randData.N = totalRows
             For position = 1 To totalRows
@@ -187,7 +187,7 @@ Module LifeTableCalculator
         For randIndex = 2 To regData.NRandTest
             If randIndex Mod 200 = 0 Then
                 NoteWriter.AppendText(panel.RichTextBox_Notes, StringTable.GetString(1076053) & randIndex)
-                ProgressReporter.DoEvents2()
+                ProgressReporter.DoEvents()
             End If
             FitWeightedSlope(slope, CInt(regData.N), regData.NoInt, xValues, yValues, weights, order, randomKeys)
             ' FitWeightedSlope returns the sentinel only when the x spread is at or below Epsilon.
@@ -384,13 +384,13 @@ Module LifeTableCalculator
                 ReportWriter3.ComputeHazardLimits(kmData.CL_Type, kmData.ZAlpha, cells(groupIndex, timeIndex).LambdaHatK)
                 ' Values and limits are clamped to the same ranges the plot builders use as Y and
                 ' CL ranges.
-                MathHelper.ClampValue(cells(groupIndex, timeIndex).LambdaHatK.Value, kmData.HazardMin, kmData.HazardMax)
-                MathHelper.ClampValue(cells(groupIndex, timeIndex).LambdaHatK.Lower, kmData.HazardCLMin, kmData.HazardCLMax)
-                MathHelper.ClampValue(cells(groupIndex, timeIndex).LambdaHatK.Upper, kmData.HazardCLMin, kmData.HazardCLMax)
+                MathHelper.WidenRange(cells(groupIndex, timeIndex).LambdaHatK.Value, kmData.HazardMin, kmData.HazardMax)
+                MathHelper.WidenRange(cells(groupIndex, timeIndex).LambdaHatK.Lower, kmData.HazardCLMin, kmData.HazardCLMax)
+                MathHelper.WidenRange(cells(groupIndex, timeIndex).LambdaHatK.Upper, kmData.HazardCLMin, kmData.HazardCLMax)
                 ReportWriter3.ComputeHazardLimits(kmData.CL_Type, kmData.ZAlpha, cells(groupIndex, timeIndex).AHat_R_)
-                MathHelper.ClampValue(cells(groupIndex, timeIndex).AHat_R_.Value, kmData.MinHazardRate, kmData.MaxHazardRate)
-                MathHelper.ClampValue(cells(groupIndex, timeIndex).AHat_R_.Lower, kmData.MinHazardRateCL, kmData.MaxHazardRateCL)
-                MathHelper.ClampValue(cells(groupIndex, timeIndex).AHat_R_.Upper, kmData.MinHazardRateCL, kmData.MaxHazardRateCL)
+                MathHelper.WidenRange(cells(groupIndex, timeIndex).AHat_R_.Value, kmData.MinHazardRate, kmData.MaxHazardRate)
+                MathHelper.WidenRange(cells(groupIndex, timeIndex).AHat_R_.Lower, kmData.MinHazardRateCL, kmData.MaxHazardRateCL)
+                MathHelper.WidenRange(cells(groupIndex, timeIndex).AHat_R_.Upper, kmData.MinHazardRateCL, kmData.MaxHazardRateCL)
                 ReportWriter3.ComputeHazardLimits(kmData.CL_Type, kmData.ZAlpha, cells(groupIndex, timeIndex).ABar)
             Next timeIndex
         Next groupIndex

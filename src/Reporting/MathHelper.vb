@@ -134,10 +134,6 @@ Module MathHelper
         Return ReadDouble(text)
     End Function
 
-    Function GetMaxN(ByVal text As String) As Double
-        Return ReadDouble(text)
-    End Function
-
     Function SafeVal(ByVal text As String) As Double
         Return ReadDouble(text)
     End Function
@@ -147,10 +143,6 @@ Module MathHelper
     End Function
 
     Function ReadConstant(ByVal text As String) As Double
-        Return ReadDouble(text)
-    End Function
-
-    Function CumulativeProbability(ByVal text As String) As Double
         Return ReadDouble(text)
     End Function
 
@@ -185,13 +177,13 @@ Module MathHelper
     End Function
 
     ''' <summary>The larger of two values.</summary>
-    Function ComputeLength(ByVal first As Double, ByVal second As Double) As Double
+    Function Max(ByVal first As Double, ByVal second As Double) As Double
         Return If(first > second, first, second)
     End Function
 
     ''' <summary>The largest of three values.</summary>
-    Function ComputeLength(ByVal first As Double, ByVal second As Double, ByVal third As Double) As Double
-        Return ComputeLength(ComputeLength(first, second), third)
+    Function Max(ByVal first As Double, ByVal second As Double, ByVal third As Double) As Double
+        Return Max(Max(first, second), third)
     End Function
 
     Function MinValue(ByVal first As Double, ByVal second As Double) As Double
@@ -218,76 +210,28 @@ Module MathHelper
         Return Min(first, second)
     End Function
 
-    Function MinMax(ByVal first As Double, ByVal second As Double) As Double
-        Return Min(first, second)
-    End Function
-
     Function MinInt(ByVal first As Integer, ByVal second As Integer) As Integer
         Return If(first < second, first, second)
     End Function
 
-    Function FirstN(ByVal first As Double, ByVal second As Double) As Double
+    Function LowerOf(ByVal first As Double, ByVal second As Double) As Double
         Return Min(first, second)
     End Function
 
-    Function GetOneT(ByVal first As Double, ByVal second As Double) As Double
+    Function LesserOf(ByVal first As Double, ByVal second As Double) As Double
         Return Min(first, second)
-    End Function
-
-    Function c6d4401c26cd900ac230bfabe3bfb00f9(ByVal first As Double, ByVal second As Double) As Double
-        Return Min(first, second)
-    End Function
-
-    Function c892e122f9952289c57b9f68b0111b745(ByVal first As Double, ByVal second As Double) As Double
-        Return Min(first, second)
-    End Function
-
-    Function SS(ByVal first As Double, ByVal second As Double) As Double
-        Return Min(first, second)
-    End Function
-
-    Function Fraction(ByVal first As Double, ByVal second As Double) As Double
-        Return Min(first, second)
-    End Function
-
-    Function IncCounter(ByVal first As Double, ByVal second As Double) As Double
-        Return Min(first, second)
-    End Function
-
-    Function Max(ByVal first As Double, ByVal second As Double) As Double
-        Return ComputeLength(first, second)
     End Function
 
     Function MaxOf(ByVal first As Double, ByVal second As Double) As Double
-        Return ComputeLength(first, second)
+        Return Max(first, second)
     End Function
 
     Function MaxInteger(ByVal first As Integer, ByVal second As Integer) As Integer
         Return If(first > second, first, second)
     End Function
 
-    Function IncrementCtr(ByVal first As Double, ByVal second As Double) As Double
-        Return ComputeLength(first, second)
-    End Function
-
-    Function FCNV(ByVal first As Double, ByVal second As Double) As Double
-        Return ComputeLength(first, second)
-    End Function
-
-    Function SetFormat(ByVal first As Double, ByVal second As Double) As Double
-        Return ComputeLength(first, second)
-    End Function
-
-    Function BoundValue(ByVal first As Double, ByVal second As Double) As Double
-        Return ComputeLength(first, second)
-    End Function
-
-    Function GetPageCount(ByVal first As Double, ByVal second As Double) As Double
-        Return ComputeLength(first, second)
-    End Function
-
     ''' <summary>Widens the running range lowest..highest to take in value; a missing value is skipped.</summary>
-    Sub ClampValue(ByVal value As Double, ByRef lowest As Double, ByRef highest As Double)
+    Sub WidenRange(ByVal value As Double, ByRef lowest As Double, ByRef highest As Double)
         If value = Missing Then Exit Sub
         If value < lowest Then lowest = value
         If value > highest Then highest = value
@@ -366,10 +310,6 @@ Module MathHelper
         Return first + second
     End Function
 
-    Function Transform(ByVal first As Double, ByVal second As Double) As Double
-        Return first + second
-    End Function
-
     ''' <summary>1 when value is the missing marker -1.7E+308, else 0.</summary>
     Function CheckMissing(ByVal value As Double) As Integer
         Return If(value = Missing, 1, 0)
@@ -379,20 +319,12 @@ Module MathHelper
         Return CheckMissing(value)
     End Function
 
-    Function IsZero(ByVal value As Double) As Integer
-        Return CheckMissing(value)
-    End Function
-
     Function MissingFlag(ByVal value As Double) As Integer
         Return CheckMissing(value)
     End Function
 
     Function IsOdd(ByVal value As Double) As Boolean
         Return CLng(Math.Floor(value)) Mod 2 <> 0
-    End Function
-
-    Function CheckSampleSize(ByVal value As Double) As Boolean
-        Return IsOdd(value)
     End Function
 
 #End Region
@@ -428,7 +360,7 @@ Module MathHelper
     End Function
 
     ''' <summary>Common (base 10) logarithm.</summary>
-    Function RoundValue(ByVal value As Double) As Double
+    Function CommonLog(ByVal value As Double) As Double
         Return Math.Log10(value)
     End Function
 
@@ -452,7 +384,7 @@ Module MathHelper
     End Function
 
     ''' <summary>The transform the callers pass kind 4 for: the inverse hyperbolic sine.</summary>
-    Function EvaluatePolynomial(ByVal kind As Integer, ByVal x As Double) As Double
+    Function ArcSinh(ByVal kind As Integer, ByVal x As Double) As Double
         Return Math.Log(x + Math.Sqrt(x * x + 1))
     End Function
 
@@ -469,10 +401,6 @@ Module MathHelper
         Return Math.Asin(value)
     End Function
 
-    Function ZScore(ByVal value As Double) As Double
-        Return Math.Asin(value)
-    End Function
-
     Function ArcSine(ByVal value As Double) As Double
         Return Math.Asin(value)
     End Function
@@ -481,7 +409,7 @@ Module MathHelper
         Return Math.Acos(value)
     End Function
 
-    Function c8a52ea2a468d3b8bdc114a718c6411b4(ByVal value As Double) As Double
+    Function ArcCosine(ByVal value As Double) As Double
         Return Math.Acos(value)
     End Function
 
@@ -490,7 +418,7 @@ Module MathHelper
         Return Math.Atan2(y, x)
     End Function
 
-    Function c97f5df9924da1741bd00260a24960f6d(ByVal y As Double, ByVal x As Double) As Double
+    Function ArcTangent2(ByVal y As Double, ByVal x As Double) As Double
         Return Math.Atan2(y, x)
     End Function
 

@@ -739,7 +739,7 @@ Namespace Reporting
 					End If
 				Else
 					If Len(iRef) = 0 Then
-						iRef = CStr(ValueFormatter.FormatValue(0, MdlPar.Cat(cCatPos - il).C(_pt_Df(_pt_Jpar).Lvl(ix))))
+						iRef = ValueFormatter.FormatValue(0, MdlPar.Cat(cCatPos - il).C(_pt_Df(_pt_Jpar).Lvl(ix)))
 					Else : iRef = iRef & StringTable.GetString(191313) & ValueFormatter.FormatValue(0, MdlPar.Cat(cCatPos - il).C(_pt_Df(_pt_Jpar).Lvl(ix)))
 					End If
 					Select Case MdlPar.Vars(cCatPos).C_Type
@@ -990,7 +990,7 @@ Namespace Reporting
 			For ncur = 1 To mr.NumRows.Total
 				' Every 20 rows, pending UI events are processed and progress is noted.
 				If ncur Mod 20 = 0 Then
-					Call ProgressReporter.DoEvents2()
+					Call ProgressReporter.DoEvents()
 					With oForm : Call NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(920181) & CStr(ncur)) : End With
 				End If
 				If FilterEngine.IsRowAllowed(ncur) Then
@@ -1257,7 +1257,7 @@ Namespace Reporting
 					mr.Warning = StringTable.GetString(1167825) & mr.Mdl.XLab(j) & StringTable.GetString(1167876)
 				End If
 			Next i
-			Call ProgressReporter.DoEvents2()
+			Call ProgressReporter.DoEvents()
 			' RSquare is the last cumulative value Sm, so it can only be set after the loop above
 			' has added every IncSeqSS. It must also come before the partial R² loop, which reads
 			' it.
@@ -1281,7 +1281,7 @@ Namespace Reporting
 				End If
 				mr.Mat.PartialCorr(j) = Math.Sqrt(mr.PartialRSquare) * Math.Sign(mr.Mat.Beta(j))
 			Next i
-			Call ProgressReporter.DoEvents2()
+			Call ProgressReporter.DoEvents()
 			mr.SSError = mr.Mat.A(mr.NNr, mr.NNc) : mr.MSError = mr.Si : mr.RootMSE = Math.Sqrt(mr.Si)
 			' The model mean square divides by NAX, which is also the numerator degrees of freedom
 			' of the F test below.

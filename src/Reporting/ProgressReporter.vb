@@ -20,12 +20,12 @@ Module ProgressReporter
     ''' <summary>
     ''' Lets queued window messages run (repaints, a click on Stop) during a long calculation.
     ''' </summary>
-    Public Sub DoEvents2()
+    Public Sub DoEvents()
         Application.DoEvents()
     End Sub
 
     ''' <summary>
-    ''' Called every few rows of a long read; pumps the messages as DoEvents2 does.
+    ''' Called every few rows of a long read; pumps the messages as DoEvents does.
     ''' </summary>
     Public Sub Reset()
         Application.DoEvents()
@@ -486,7 +486,7 @@ Module ProgressReporter
     ''' <summary>
     ''' As ComputeDescriptives, with the total weight in place of the running totals.
     ''' </summary>
-    Public Sub c7fff3a7a48ff649b751e9c3f159cb357(ByVal count As Integer, ByVal values() As Double, ByVal weights() As Double, ByRef n As Integer,
+    Public Sub TabulateWithTotal(ByVal count As Integer, ByVal values() As Double, ByVal weights() As Double, ByRef n As Integer,
                                                  ByRef distinct() As Double, ByRef freqs() As Double, ByRef total As Double)
         Dim cumulative() As Double = Nothing
         Tabulate(count, values, weights, n, distinct, freqs, cumulative)

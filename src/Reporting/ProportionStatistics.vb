@@ -9,24 +9,24 @@ Namespace Reporting
 
         ''' <summary>
         ''' Fills five fields of terms from the minus-sign root of a quadratic. The root line
-        ''' divides by 2 * (cd2506fddb21e85c04deb4c5298708c78 - 1). A value of exactly 1 in that
+        ''' divides by 2 * (TrialRatio - 1). A value of exactly 1 in that
         ''' field therefore returns early and leaves the derived fields unchanged.
         ''' </summary>
         Public Sub SolveQuadraticTerms(ByRef terms As BootSettings.QuadraticTerms)
 
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             'Nothing to compute when the ratio equals one.
-            If terms.cd2506fddb21e85c04deb4c5298708c78 = 1.0 Then Exit Sub
+            If terms.TrialRatio = 1.0 Then Exit Sub
 
-            terms.c37fbc84f0c0e7be085d50cf2a24744c1 = terms.cd2506fddb21e85c04deb4c5298708c78 * (terms.cb59d2ecc6cb7b1180eb6cf2caa41abff + terms.c98238cfd21475291843e93d4bed4efd7) + (terms.cd564e9bcf64e68d8e51556fdf5aec5da - terms.c98238cfd21475291843e93d4bed4efd7)
+            terms.LinearCoef = terms.TrialRatio * (terms.RowMargin1 + terms.ColumnMargin1) + (terms.RowMargin2 - terms.ColumnMargin1)
             ' A negative discriminant makes Sqrt return NaN, which then passes into every field
             ' derived below.
-            terms.cec9af88e3c0f8e1f50a9d3dc0f949414 = Sqrt(terms.c37fbc84f0c0e7be085d50cf2a24744c1 * terms.c37fbc84f0c0e7be085d50cf2a24744c1 - 4 * terms.cb59d2ecc6cb7b1180eb6cf2caa41abff * terms.c98238cfd21475291843e93d4bed4efd7 * terms.cd2506fddb21e85c04deb4c5298708c78 * (terms.cd2506fddb21e85c04deb4c5298708c78 - 1))
-            terms.c383f136e2f8a27b35ca7e7c4b816e3cd = (terms.c37fbc84f0c0e7be085d50cf2a24744c1 - terms.cec9af88e3c0f8e1f50a9d3dc0f949414) / (terms.cd2506fddb21e85c04deb4c5298708c78 + terms.cd2506fddb21e85c04deb4c5298708c78 - 2)
-            terms.c4b22ca4de73fc43202697d58f41e8476 = terms.cb59d2ecc6cb7b1180eb6cf2caa41abff - terms.c383f136e2f8a27b35ca7e7c4b816e3cd
-            terms.c80a61b8c03cb54574f469b3e7b3729de = terms.c98238cfd21475291843e93d4bed4efd7 - terms.c383f136e2f8a27b35ca7e7c4b816e3cd
-            terms.c50112b5a4d9b62b110959c8843f34251 = terms.ced97c8bcc7d571505c9cb6ce37c539d5 - terms.cb59d2ecc6cb7b1180eb6cf2caa41abff + terms.c383f136e2f8a27b35ca7e7c4b816e3cd
+            terms.SqrtDiscriminant = Sqrt(terms.LinearCoef * terms.LinearCoef - 4 * terms.RowMargin1 * terms.ColumnMargin1 * terms.TrialRatio * (terms.TrialRatio - 1))
+            terms.ExpectedA = (terms.LinearCoef - terms.SqrtDiscriminant) / (terms.TrialRatio + terms.TrialRatio - 2)
+            terms.ExpectedB = terms.RowMargin1 - terms.ExpectedA
+            terms.ExpectedC = terms.ColumnMargin1 - terms.ExpectedA
+            terms.ExpectedD = terms.ColumnMargin2 - terms.RowMargin1 + terms.ExpectedA
 
         End Sub
 
@@ -120,8 +120,8 @@ Namespace Reporting
                     If count > 0 And failures > 0 Then
                         '  Compute statistics for exact confidence limits (Beta function).
                         prob = 1.0 - alpha / 2
-                        fLower = NormalDistribution.c2aa96b9900e3f04acb16b1854fc8872b(prob, failures + failures + 2, count + count)
-                        fUpper = NormalDistribution.c2aa96b9900e3f04acb16b1854fc8872b(prob, count + count + 2, failures + failures)
+                        fLower = NormalDistribution.FPercentPoint(prob, failures + failures + 2, count + count)
+                        fUpper = NormalDistribution.FPercentPoint(prob, count + count + 2, failures + failures)
 
                         '  Set results.
                         limits.Value = count / total
@@ -247,8 +247,8 @@ Namespace Reporting
             'uPt = the last point evaluated
             'stepE = the distance moved on the second to last step
             midPoint = (lowLimit + highLimit) / 2
-            lowerEnd = MathHelper.c6d4401c26cd900ac230bfabe3bfb00f9(lowLimit, highLimit)
-            upperEnd = MathHelper.ComputeLength(lowLimit, highLimit)
+            lowerEnd = MathHelper.LowerOf(lowLimit, highLimit)
+            upperEnd = MathHelper.Max(lowLimit, highLimit)
             vPt = midPoint
             wPt = vPt
             xPt = vPt
@@ -377,8 +377,8 @@ StepStage:
             'This gives the starting point of the Brent method.
 
             Dim range As Double, k As Integer, stepSize As Double, points As Integer, xTry As Double, upper As Double
-            Dim lower As Double = MathHelper.c6d4401c26cd900ac230bfabe3bfb00f9(lowLimit, highLimit)
-            upper = MathHelper.ComputeLength(lowLimit, highLimit)
+            Dim lower As Double = MathHelper.LowerOf(lowLimit, highLimit)
+            upper = MathHelper.Max(lowLimit, highLimit)
             range = upper - lower
             ' Wider brackets get more points. Range 0.8 gives 10 points 0.0889 apart, and range
             ' 0.4 gives 5 points 0.1 apart.
@@ -422,10 +422,10 @@ StepStage:
             Dim qa As Double, qb As Double, qc As Double
             Dim skew As Double
 
-            count1 = score.T.c445958fa8db26e97e3dbcd02c5944c3d
-            count2 = score.T.c2ef998ad1736323ec44d6a51083bf7d2
-            fail1 = score.T.c2993bfbaac794b0e8ed34de88b761fa5
-            fail2 = score.T.c5d26343922600d3355d48ce8cf5cf2a7
+            count1 = score.T.Cell11
+            count2 = score.T.Cell21
+            fail1 = score.T.Cell12
+            fail2 = score.T.Cell22
             Dim successes As Double = count1 + count2
             Dim total As Double
             Dim n1 As Double = count1 + fail1
@@ -535,10 +535,10 @@ StepStage:
             Dim count1 As Double, count2 As Double, fail1 As Double, fail2 As Double
             Dim qa As Double, qb As Double, qc As Double
 
-            count1 = score.T.c445958fa8db26e97e3dbcd02c5944c3d
-            count2 = score.T.c2ef998ad1736323ec44d6a51083bf7d2
-            fail1 = score.T.c2993bfbaac794b0e8ed34de88b761fa5
-            fail2 = score.T.c5d26343922600d3355d48ce8cf5cf2a7
+            count1 = score.T.Cell11
+            count2 = score.T.Cell21
+            fail1 = score.T.Cell12
+            fail2 = score.T.Cell22
             Dim successes As Double = count1 + count2
             Dim total As Double
             Dim n1 As Double = count1 + fail1
@@ -632,10 +632,10 @@ StepStage:
             'Compute the score statistic for the difference between two proportions.
             Dim dyRoot1 As Double, dyRoot2 As Double
             Dim count1 As Double, count2 As Double, fail1 As Double, fail2 As Double, work As Double
-            count1 = score.T.c445958fa8db26e97e3dbcd02c5944c3d
-            count2 = score.T.c2ef998ad1736323ec44d6a51083bf7d2
-            fail1 = score.T.c2993bfbaac794b0e8ed34de88b761fa5
-            fail2 = score.T.c5d26343922600d3355d48ce8cf5cf2a7
+            count1 = score.T.Cell11
+            count2 = score.T.Cell21
+            fail1 = score.T.Cell12
+            fail2 = score.T.Cell22
             Dim c0 As Double, c1 As Double, c2 As Double, nTotal As Double, threeN As Double
             Dim successes As Double = count1 + count2
             Dim total As Double
@@ -647,7 +647,7 @@ StepStage:
             Dim p2Root As Double
             Dim p2Hat As Double = count2 / n2
 
-            If score.T.ca778a422b3c32f4e289ee1d3020f60f4 = 0 Then BrentSolver.c88bbd8f5f5ea674b8a5a3f1deb0a93fd(score.T)
+            If score.T.MarginsSet = 0 Then BrentSolver.InitTable(score.T)
 
             ' A table of one observation or none leaves DY at 0. The guard also keeps total - 1.0
             ' positive for the factor in case 1.
@@ -679,10 +679,10 @@ StepStage:
                 ' branches then apply the same angle formula.
                 If vTerm <> 0.0 Then
                     cosArg = uTerm / vTerm / vTerm / vTerm
-                    angle = (1.0 / 3.0) * (3.14159265358979 + MathHelper.c8a52ea2a468d3b8bdc114a718c6411b4(cosArg))
+                    angle = (1.0 / 3.0) * (3.14159265358979 + MathHelper.ArcCosine(cosArg))
                 Else
                     cosArg = 0.0
-                    angle = (1.0 / 3.0) * (3.14159265358979 + MathHelper.c8a52ea2a468d3b8bdc114a718c6411b4(cosArg))
+                    angle = (1.0 / 3.0) * (3.14159265358979 + MathHelper.ArcCosine(cosArg))
                 End If
 
                 '  Compute the new value.
@@ -763,8 +763,8 @@ StepStage:
             'Sums the probabilities of all outcomes that are at least as extreme as the observed one.
             'Call with testKind equal to 0 for the difference and another value for the ratio.
 
-            score.T.ca778a422b3c32f4e289ee1d3020f60f4 = 0
-            BrentSolver.c88bbd8f5f5ea674b8a5a3f1deb0a93fd(score.T)
+            score.T.MarginsSet = 0
+            BrentSolver.InitTable(score.T)
 
             If testKind = 0 Then
                 cfDifference:
@@ -834,8 +834,8 @@ StepStage:
             Dim col As Object
             ' The loop bounds round with CInt, while ComputeJointLikelihood truncates with Int.
             ' Group sizes must therefore be whole numbers for the two to describe the same table.
-            Dim rowTotal As Integer = CInt(score.T.c46ccc2adfc37dcd2357be0bb28bbed86)
-            Dim colTotal As Integer = CInt(score.T.c0050e7f8ef4a3a4556266d31d0cb6ad7)
+            Dim rowTotal As Integer = CInt(score.T.N1)
+            Dim colTotal As Integer = CInt(score.T.N2)
             score.RSum = 0.0
             Dim outcome As SectionVariable.P2ScoreType
             ' Every table with the same two group sizes is visited, which is (first size + 1) *
@@ -844,12 +844,12 @@ StepStage:
             For row = 0 To rowTotal
                 For col = 0 To colTotal
                     outcome = score
-                    outcome.T.c445958fa8db26e97e3dbcd02c5944c3d = row
-                    outcome.T.c2ef998ad1736323ec44d6a51083bf7d2 = CDbl(col)
-                    outcome.T.c2993bfbaac794b0e8ed34de88b761fa5 = rowTotal - row
-                    outcome.T.c5d26343922600d3355d48ce8cf5cf2a7 = CDbl(colTotal - col)
-                    outcome.T.ca778a422b3c32f4e289ee1d3020f60f4 = 0
-                    BrentSolver.c88bbd8f5f5ea674b8a5a3f1deb0a93fd(outcome.T)
+                    outcome.T.Cell11 = row
+                    outcome.T.Cell21 = CDbl(col)
+                    outcome.T.Cell12 = rowTotal - row
+                    outcome.T.Cell22 = CDbl(colTotal - col)
+                    outcome.T.MarginsSet = 0
+                    BrentSolver.InitTable(outcome.T)
                     If testKind = 0 Then
                         ComputeDifferenceScore(outcome)
                     Else
@@ -874,12 +874,12 @@ StepStage:
             'Compute the probability of the table for the proportions Pi1 and Pi2.
             Dim logTotal As Double, logProb1 As Double, logProb2 As Double
 
-            Dim sampleSize As Double = Int(score.T.c46ccc2adfc37dcd2357be0bb28bbed86)
-            Dim successes As Double = Int(score.T.c445958fa8db26e97e3dbcd02c5944c3d)
+            Dim sampleSize As Double = Int(score.T.N1)
+            Dim successes As Double = Int(score.T.Cell11)
             logProb1 = ComputeBoundedTerm(sampleSize, score.Pi1, score.LPi1, score.LQi1, successes)
 
-            sampleSize = Int(score.T.c0050e7f8ef4a3a4556266d31d0cb6ad7)
-            successes = Int(score.T.c2ef998ad1736323ec44d6a51083bf7d2)
+            sampleSize = Int(score.T.N2)
+            successes = Int(score.T.Cell21)
             logProb2 = ComputeBoundedTerm(sampleSize, score.Pi2, score.LPi2, score.LQi2, successes)
             logTotal = logProb1 + logProb2
 
@@ -952,10 +952,10 @@ StepStage:
 
                 Case 3, 103, 203
                     'Score test for the difference.
-                    scoreData.T.c445958fa8db26e97e3dbcd02c5944c3d = success1
-                    scoreData.T.c2993bfbaac794b0e8ed34de88b761fa5 = fail1
-                    scoreData.T.c2ef998ad1736323ec44d6a51083bf7d2 = success2
-                    scoreData.T.c5d26343922600d3355d48ce8cf5cf2a7 = fail2
+                    scoreData.T.Cell11 = success1
+                    scoreData.T.Cell12 = fail1
+                    scoreData.T.Cell21 = success2
+                    scoreData.T.Cell22 = fail2
                     scoreData.Delta = hypValue
                     Select Case testType
                         Case 3
@@ -977,7 +977,7 @@ StepStage:
                     coef(1) = success1 + success2
                     mode = 1
                     tolerance = 0.0000000001
-                    RationalFitFunctions.c79368007999b5033cc70e36040dd53b4(mode, degree, tolerance, coef, realRoots, imagRoots, errorFlag)
+                    RationalFitFunctions.PolynomialRoots(mode, degree, tolerance, coef, realRoots, imagRoots, errorFlag)
                     bestIndex = 0
                     ' Every accepted root lies in [0, 1] on both coordinates, so its distance is
                     ' at most 2. The first acceptable root therefore always beats the starting
@@ -1021,7 +1021,7 @@ StepStage:
                     coef(1) = success1 + success2
                     mode = 1
                     tolerance = 0.0000000001
-                    RationalFitFunctions.c79368007999b5033cc70e36040dd53b4(mode, degree, tolerance, coef, realRoots, imagRoots, errorFlag)
+                    RationalFitFunctions.PolynomialRoots(mode, degree, tolerance, coef, realRoots, imagRoots, errorFlag)
                     bestIndex = 0
                     bestDist = 100.0
                     For k = 1 To degree
@@ -1058,10 +1058,10 @@ StepStage:
 
                 Case 19, 119, 219
                     'Score test for the ratio.
-                    scoreData.T.c445958fa8db26e97e3dbcd02c5944c3d = success1
-                    scoreData.T.c2993bfbaac794b0e8ed34de88b761fa5 = fail1
-                    scoreData.T.c2ef998ad1736323ec44d6a51083bf7d2 = success2
-                    scoreData.T.c5d26343922600d3355d48ce8cf5cf2a7 = fail2
+                    scoreData.T.Cell11 = success1
+                    scoreData.T.Cell12 = fail1
+                    scoreData.T.Cell21 = success2
+                    scoreData.T.Cell22 = fail2
                     scoreData.Ratio = hypValue
                     Select Case testType
                         Case 19
@@ -1077,10 +1077,10 @@ StepStage:
 
                 Case 20, 120
                     'Score test for the odds ratio.
-                    scoreData.T.c445958fa8db26e97e3dbcd02c5944c3d = success1
-                    scoreData.T.c2993bfbaac794b0e8ed34de88b761fa5 = fail1
-                    scoreData.T.c2ef998ad1736323ec44d6a51083bf7d2 = success2
-                    scoreData.T.c5d26343922600d3355d48ce8cf5cf2a7 = fail2
+                    scoreData.T.Cell11 = success1
+                    scoreData.T.Cell12 = fail1
+                    scoreData.T.Cell21 = success2
+                    scoreData.T.Cell22 = fail2
                     scoreData.OddsRatio = hypValue
                     Select Case testType
                         Case 20
@@ -1120,7 +1120,7 @@ StepStage:
                 End If
             Else
                 Dim logComb As Double, logPower As Double
-                logComb = BrentSolver.c96534bd55d989f5cbbed51b83f2f1d56(total, count)
+                logComb = BrentSolver.LogBinomial(total, count)
                 ' For 2 of 4 at prob 0.5, logPower is 4 * Log(0.5) = -2.773. logP and logQ are not
                 ' recomputed here, so they must match prob.
                 logPower = count * logP + (total - count) * logQ
@@ -1186,35 +1186,35 @@ StepStage:
 
         ''' <summary>
         ''' Runs each selected test through FillHypothesisRow in a fixed order. In the ratio and
-        ''' odds ratio sections, three fields of opts.ce2301b5be575944915bca95b9e27d0fe are replaced
+        ''' odds ratio sections, three fields of opts.HypothesisRow are replaced
         ''' by a first trio of values and then by a second trio. Test numbers above 100 in those
         ''' sections run with the second trio.
         ''' </summary>
         Public Sub FillPanelResults(ByRef opts As CategoryModels.ReportOptions, ByVal panel As FENBEFEN.PanelFrm)
             'Compute every requested hypothesis test and fill its row of the report.
 
-            BrentSolver.c88bbd8f5f5ea674b8a5a3f1deb0a93fd(opts.ce2301b5be575944915bca95b9e27d0fe)
+            BrentSolver.InitTable(opts.HypothesisRow)
 
             ' These nine values are assigned after the BrentSolver call. Anything that call left
             ' in these fields is therefore replaced by the opts values.
-            opts.ce2301b5be575944915bca95b9e27d0fe.cbecb62b07884bee5271475adb21e7cc7 = opts.cbecb62b07884bee5271475adb21e7cc7
-            opts.ce2301b5be575944915bca95b9e27d0fe.ce00ee8455c140746115b80825a0023ac = opts.ce00ee8455c140746115b80825a0023ac
-            opts.ce2301b5be575944915bca95b9e27d0fe.c5a568cbe159aafb46b1913baf0574b44 = opts.c5a568cbe159aafb46b1913baf0574b44
-            opts.ce2301b5be575944915bca95b9e27d0fe.c2cc7103d59b7f98b50c889bb99eb3998 = opts.c2cc7103d59b7f98b50c889bb99eb3998
-            opts.ce2301b5be575944915bca95b9e27d0fe.c6d0904ec9e67cbc4d86e4546c4a588bf = opts.c6d0904ec9e67cbc4d86e4546c4a588bf
-            opts.ce2301b5be575944915bca95b9e27d0fe.c80d8d5c09217a0777a2aea8333b31000 = opts.c80d8d5c09217a0777a2aea8333b31000
-            opts.ce2301b5be575944915bca95b9e27d0fe.c61e6b93fd1192f21ae3f039a08c1e3c7 = opts.c61e6b93fd1192f21ae3f039a08c1e3c7
-            opts.ce2301b5be575944915bca95b9e27d0fe.c0006bcc391eef26445ef58c235fbf2e0 = opts.c0006bcc391eef26445ef58c235fbf2e0
-            opts.ce2301b5be575944915bca95b9e27d0fe.cdefd5d64f0fb4482c0bfc0f41283fdf1 = opts.cdefd5d64f0fb4482c0bfc0f41283fdf1
+            opts.HypothesisRow.NullDifference = opts.NullDifference
+            opts.HypothesisRow.NullRatio = opts.NullRatio
+            opts.HypothesisRow.NullOddsRatio = opts.NullOddsRatio
+            opts.HypothesisRow.Successes1 = opts.Successes1
+            opts.HypothesisRow.Failures1 = opts.Failures1
+            opts.HypothesisRow.Successes2 = opts.Successes2
+            opts.HypothesisRow.Failures2 = opts.Failures2
+            opts.HypothesisRow.c0006bcc391eef26445ef58c235fbf2e0 = opts.c0006bcc391eef26445ef58c235fbf2e0
+            opts.HypothesisRow.cdefd5d64f0fb4482c0bfc0f41283fdf1 = opts.cdefd5d64f0fb4482c0bfc0f41283fdf1
 
             Dim savedValue1 As Double, savedValue3 As Double, savedValue2 As Double
             Dim row As Integer
             Dim testNumber As Integer
 
             'Initialize the hypothesis probabilities.
-            For row = 1 To opts.ca012227bf09ff04f1fe323a28e304ac8
-                With opts.c3f6f3f3a06c141041dcca45a14c35ada(row)
-                    .Alpha = opts.cab7f978d03458bc2d5bd8810980214b6
+            For row = 1 To opts.TestRowCount
+                With opts.TestRows(row)
+                    .Alpha = opts.TestAlpha
                     .Prob = -1.7E+308
                     .Ts = -1.7E+308
                     .Value = -1.7E+308
@@ -1222,477 +1222,477 @@ StepStage:
             Next
 
             testNumber = 1
-            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
             testNumber = 5
-            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
             testNumber = 9
-            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
             testNumber = 10
-            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
             testNumber = 13
-            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
             testNumber = 16
-            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
 
             ' And and Or act bitwise on these integer flags, so the first pair must share a set
             ' bit. With 0/1 flags, that means both are 1.
-            If (opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 And opts.c4769fc3994d145c5477fba2c19b6af88) <> 0 AndAlso (opts.cd988937fe40b2de69cf2b7ca13afb3d3 Or opts.cb27bfec6da973f30f30bca27bb2fed34) <> 0 AndAlso (opts.c23782498bba95cec0c8d5e38b5318831 = 1 Or opts.cdc4b1b2accee68db23845acf9988a6be = 1 Or opts.c40ad80a7ba67d7e4a881062ac5852001 = 1 Or opts.cb780158390911074cf1528a5e7bddc12 = 1) Then
+            If (opts.DoExactTests And opts.DoExactEqualityTest) <> 0 AndAlso (opts.DoDifferenceTests Or opts.DoRatioTests) <> 0 AndAlso (opts.ExactEqualityOption1 = 1 Or opts.ExactEqualityOption2 = 1 Or opts.ExactEqualityOption3 = 1 Or opts.ExactEqualityOption4 = 1) Then
                 testNumber = 21
-                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
             End If
 
-            If opts.c8d03711ec30f119568d8d308ba71abf7 <> 0 AndAlso (opts.cd934bff63f9d80635c586303f029540c Or opts.ced2d0391d8d26a3094fccf5f3f2e600e Or opts.c983c09b2583b5230b9ec292650216dab) <> 0 Then
+            If opts.DoOddsRatioTests <> 0 AndAlso (opts.RatioSection Or opts.OddsSection Or opts.EqualitySection) <> 0 Then
                 testNumber = 24
-                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
             End If
 
             ' The difference section uses the three fields as copied at the top. Only the ratio
             ' and odds ratio sections replace them.
-            If opts.cf3d9a3f7b58891876597ebc9b482335f <> 0 Then
+            If opts.DoSectionTests <> 0 Then
                 'Difference section
-                If opts.c983c09b2583b5230b9ec292650216dab <> 0 Then
-                    If opts.cd988937fe40b2de69cf2b7ca13afb3d3 <> 0 Then
+                If opts.EqualitySection <> 0 Then
+                    If opts.DoDifferenceTests <> 0 Then
                         testNumber = 41
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 49
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 55
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
-                        If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                            If opts.c8db94bc641ff7676491e3d8d3f4be319 <> 0 Then
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
+                        If opts.DoExactTests <> 0 Then
+                            If opts.DoExactDiffFM <> 0 Then
                                 testNumber = 43
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.c40264372bdfef5e36352a1746a609764 <> 0 Then
+                            If opts.DoExactDiffMN <> 0 Then
                                 testNumber = 69
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.cd01a0d4f5b52e7f0460837ada5b1b83b <> 0 Then
+                            If opts.DoExactDiffGN <> 0 Then
                                 testNumber = 70
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
                         End If
                     End If
 
-                    If opts.cb27bfec6da973f30f30bca27bb2fed34 <> 0 Then
+                    If opts.DoRatioTests <> 0 Then
                         testNumber = 42
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 52
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 58
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
-                        If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                            If opts.cdae12603e7efb07cb582d545c5a4551e <> 0 Then
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
+                        If opts.DoExactTests <> 0 Then
+                            If opts.DoExactRatioFM <> 0 Then
                                 testNumber = 71
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.cb45e009f80ad20b69efeea19d645a487 <> 0 Then
+                            If opts.DoExactRatioMN <> 0 Then
                                 testNumber = 44
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.c05782cb07ef4d8e6be644b36f6a87402 <> 0 Then
+                            If opts.DoExactRatioGN <> 0 Then
                                 testNumber = 72
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
                         End If
                     End If
 
-                    If opts.c8d03711ec30f119568d8d308ba71abf7 <> 0 Then
-                        If opts.c707e1e12ab556973b91cae842d2b6573 <> 0 Then
+                    If opts.DoOddsRatioTests <> 0 Then
+                        If opts.DoAsymptoticTests <> 0 Then
                             testNumber = 81
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             testNumber = 82
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         End If
-                        If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                            If opts.cb996eaed411814c3c4b05cfdbb5d1a14 <> 0 Then
+                        If opts.DoExactTests <> 0 Then
+                            If opts.DoExactOddsFM <> 0 Then
                                 testNumber = 91
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.c7fbdf1b7e9bd0647b667f6b663266b2a <> 0 Then
+                            If opts.DoExactOddsMN <> 0 Then
                                 testNumber = 92
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
                         End If
                     End If
                 End If
 
                 'Ratio section
-                If opts.cd934bff63f9d80635c586303f029540c <> 0 Then
+                If opts.RatioSection <> 0 Then
                     ' The current values are saved because this section overwrites them twice. The
                     ' odds ratio section and the final block must see them again afterwards.
-                    savedValue1 = opts.ce2301b5be575944915bca95b9e27d0fe.cbecb62b07884bee5271475adb21e7cc7
-                    savedValue2 = opts.ce2301b5be575944915bca95b9e27d0fe.ce00ee8455c140746115b80825a0023ac
-                    savedValue3 = opts.ce2301b5be575944915bca95b9e27d0fe.c5a568cbe159aafb46b1913baf0574b44
-                    opts.ce2301b5be575944915bca95b9e27d0fe.cbecb62b07884bee5271475adb21e7cc7 = opts.cb18cf0e64792c575ee9df6295df581d7
-                    opts.ce2301b5be575944915bca95b9e27d0fe.ce00ee8455c140746115b80825a0023ac = opts.c9d5242e1692986981eb826091e722908
-                    opts.ce2301b5be575944915bca95b9e27d0fe.c5a568cbe159aafb46b1913baf0574b44 = opts.cde0cea0086047c5f7563ccb263948db1
+                    savedValue1 = opts.HypothesisRow.NullDifference
+                    savedValue2 = opts.HypothesisRow.NullRatio
+                    savedValue3 = opts.HypothesisRow.NullOddsRatio
+                    opts.HypothesisRow.NullDifference = opts.RatioSectionDifference1
+                    opts.HypothesisRow.NullRatio = opts.RatioSectionRatio1
+                    opts.HypothesisRow.NullOddsRatio = opts.RatioSectionOddsRatio1
 
-                    If opts.cd988937fe40b2de69cf2b7ca13afb3d3 <> 0 Then
+                    If opts.DoDifferenceTests <> 0 Then
                         testNumber = 37
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 50
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 56
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
-                        If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                            If opts.c8db94bc641ff7676491e3d8d3f4be319 <> 0 Then
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
+                        If opts.DoExactTests <> 0 Then
+                            If opts.DoExactDiffFM <> 0 Then
                                 testNumber = 39
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.c40264372bdfef5e36352a1746a609764 <> 0 Then
+                            If opts.DoExactDiffMN <> 0 Then
                                 testNumber = 65
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.cd01a0d4f5b52e7f0460837ada5b1b83b <> 0 Then
+                            If opts.DoExactDiffGN <> 0 Then
                                 testNumber = 66
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
                         End If
                     End If
 
-                    If opts.cb27bfec6da973f30f30bca27bb2fed34 <> 0 Then
+                    If opts.DoRatioTests <> 0 Then
                         testNumber = 38
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 53
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 59
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
-                        If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                            If opts.cdae12603e7efb07cb582d545c5a4551e <> 0 Then
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
+                        If opts.DoExactTests <> 0 Then
+                            If opts.DoExactRatioFM <> 0 Then
                                 testNumber = 67
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.cb45e009f80ad20b69efeea19d645a487 <> 0 Then
+                            If opts.DoExactRatioMN <> 0 Then
                                 testNumber = 40
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.c05782cb07ef4d8e6be644b36f6a87402 <> 0 Then
+                            If opts.DoExactRatioGN <> 0 Then
                                 testNumber = 68
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
                         End If
                     End If
 
-                    If opts.c8d03711ec30f119568d8d308ba71abf7 <> 0 Then
-                        If opts.c707e1e12ab556973b91cae842d2b6573 <> 0 Then
+                    If opts.DoOddsRatioTests <> 0 Then
+                        If opts.DoAsymptoticTests <> 0 Then
                             testNumber = 83
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             testNumber = 84
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         End If
-                        If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                            If opts.cb996eaed411814c3c4b05cfdbb5d1a14 <> 0 Then
+                        If opts.DoExactTests <> 0 Then
+                            If opts.DoExactOddsFM <> 0 Then
                                 testNumber = 93
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.c7fbdf1b7e9bd0647b667f6b663266b2a <> 0 Then
+                            If opts.DoExactOddsMN <> 0 Then
                                 testNumber = 94
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
                         End If
                     End If
 
                     ' Second trio for the ratio section: tests 137 to 194 run with these values,
                     ' while 37 to 94 used the first trio.
-                    opts.ce2301b5be575944915bca95b9e27d0fe.cbecb62b07884bee5271475adb21e7cc7 = opts.ce95b6ead8e05cfe06f1e5eda9a5ab6c9
-                    opts.ce2301b5be575944915bca95b9e27d0fe.ce00ee8455c140746115b80825a0023ac = opts.c060f26569ec977afd6a0c20c325a43a6
-                    opts.ce2301b5be575944915bca95b9e27d0fe.c5a568cbe159aafb46b1913baf0574b44 = opts.cb1f5e7a4dc2bf75420f31e894d269207
+                    opts.HypothesisRow.NullDifference = opts.RatioSectionDifference2
+                    opts.HypothesisRow.NullRatio = opts.RatioSectionRatio2
+                    opts.HypothesisRow.NullOddsRatio = opts.RatioSectionOddsRatio2
 
-                    If opts.cd988937fe40b2de69cf2b7ca13afb3d3 <> 0 Then
+                    If opts.DoDifferenceTests <> 0 Then
                         testNumber = 137
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 150
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 156
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
-                        If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                            If opts.c8db94bc641ff7676491e3d8d3f4be319 <> 0 Then
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
+                        If opts.DoExactTests <> 0 Then
+                            If opts.DoExactDiffFM <> 0 Then
                                 testNumber = 139
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.c40264372bdfef5e36352a1746a609764 <> 0 Then
+                            If opts.DoExactDiffMN <> 0 Then
                                 testNumber = 165
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.cd01a0d4f5b52e7f0460837ada5b1b83b <> 0 Then
+                            If opts.DoExactDiffGN <> 0 Then
                                 testNumber = 166
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
                         End If
                     End If
 
-                    If opts.cb27bfec6da973f30f30bca27bb2fed34 <> 0 Then
+                    If opts.DoRatioTests <> 0 Then
                         testNumber = 138
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 153
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 159
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
-                        If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                            If opts.cdae12603e7efb07cb582d545c5a4551e <> 0 Then
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
+                        If opts.DoExactTests <> 0 Then
+                            If opts.DoExactRatioFM <> 0 Then
                                 testNumber = 167
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.cb45e009f80ad20b69efeea19d645a487 <> 0 Then
+                            If opts.DoExactRatioMN <> 0 Then
                                 testNumber = 140
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.c05782cb07ef4d8e6be644b36f6a87402 <> 0 Then
+                            If opts.DoExactRatioGN <> 0 Then
                                 testNumber = 168
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
                         End If
                     End If
 
-                    If opts.c8d03711ec30f119568d8d308ba71abf7 <> 0 Then
-                        If opts.c707e1e12ab556973b91cae842d2b6573 <> 0 Then
+                    If opts.DoOddsRatioTests <> 0 Then
+                        If opts.DoAsymptoticTests <> 0 Then
                             testNumber = 183
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             testNumber = 184
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         End If
-                        If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                            If opts.cb996eaed411814c3c4b05cfdbb5d1a14 <> 0 Then
+                        If opts.DoExactTests <> 0 Then
+                            If opts.DoExactOddsFM <> 0 Then
                                 testNumber = 193
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.c7fbdf1b7e9bd0647b667f6b663266b2a <> 0 Then
+                            If opts.DoExactOddsMN <> 0 Then
                                 testNumber = 194
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
                         End If
                     End If
 
                     'Restore values changed above back to normal.
-                    opts.ce2301b5be575944915bca95b9e27d0fe.cbecb62b07884bee5271475adb21e7cc7 = savedValue1
-                    opts.ce2301b5be575944915bca95b9e27d0fe.ce00ee8455c140746115b80825a0023ac = savedValue2
-                    opts.ce2301b5be575944915bca95b9e27d0fe.c5a568cbe159aafb46b1913baf0574b44 = savedValue3
+                    opts.HypothesisRow.NullDifference = savedValue1
+                    opts.HypothesisRow.NullRatio = savedValue2
+                    opts.HypothesisRow.NullOddsRatio = savedValue3
                 End If
                 'end ratio section
 
                 'Odds Ratio Section
-                If opts.ced2d0391d8d26a3094fccf5f3f2e600e <> 0 Then
+                If opts.OddsSection <> 0 Then
                     ' The values are saved again here, so this section restores whatever the ratio
                     ' section put back.
-                    savedValue1 = opts.ce2301b5be575944915bca95b9e27d0fe.cbecb62b07884bee5271475adb21e7cc7
-                    savedValue2 = opts.ce2301b5be575944915bca95b9e27d0fe.ce00ee8455c140746115b80825a0023ac
-                    savedValue3 = opts.ce2301b5be575944915bca95b9e27d0fe.c5a568cbe159aafb46b1913baf0574b44
-                    opts.ce2301b5be575944915bca95b9e27d0fe.cbecb62b07884bee5271475adb21e7cc7 = opts.c988721a433dd1cc3b31e9b1db7d2c80d
-                    opts.ce2301b5be575944915bca95b9e27d0fe.ce00ee8455c140746115b80825a0023ac = opts.c2364d1f0d2cf8f9a87ae2f4f1b5d1028
-                    opts.ce2301b5be575944915bca95b9e27d0fe.c5a568cbe159aafb46b1913baf0574b44 = opts.cd5120978d5ec5bee295d5ef430e84515
+                    savedValue1 = opts.HypothesisRow.NullDifference
+                    savedValue2 = opts.HypothesisRow.NullRatio
+                    savedValue3 = opts.HypothesisRow.NullOddsRatio
+                    opts.HypothesisRow.NullDifference = opts.OddsSectionDifference1
+                    opts.HypothesisRow.NullRatio = opts.OddsSectionRatio1
+                    opts.HypothesisRow.NullOddsRatio = opts.OddsSectionOddsRatio1
 
-                    If opts.cd988937fe40b2de69cf2b7ca13afb3d3 <> 0 Then
+                    If opts.DoDifferenceTests <> 0 Then
                         testNumber = 33
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 51
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 57
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
-                        If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                            If opts.c8db94bc641ff7676491e3d8d3f4be319 <> 0 Then
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
+                        If opts.DoExactTests <> 0 Then
+                            If opts.DoExactDiffFM <> 0 Then
                                 testNumber = 35
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.c40264372bdfef5e36352a1746a609764 <> 0 Then
+                            If opts.DoExactDiffMN <> 0 Then
                                 testNumber = 61
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.cd01a0d4f5b52e7f0460837ada5b1b83b <> 0 Then
+                            If opts.DoExactDiffGN <> 0 Then
                                 testNumber = 62
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
                         End If
                     End If
 
-                    If opts.cb27bfec6da973f30f30bca27bb2fed34 <> 0 Then
+                    If opts.DoRatioTests <> 0 Then
                         testNumber = 34
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 54
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 60
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
-                        If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                            If opts.cdae12603e7efb07cb582d545c5a4551e <> 0 Then
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
+                        If opts.DoExactTests <> 0 Then
+                            If opts.DoExactRatioFM <> 0 Then
                                 testNumber = 63
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.cb45e009f80ad20b69efeea19d645a487 <> 0 Then
+                            If opts.DoExactRatioMN <> 0 Then
                                 testNumber = 36
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.c05782cb07ef4d8e6be644b36f6a87402 <> 0 Then
+                            If opts.DoExactRatioGN <> 0 Then
                                 testNumber = 64
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
                         End If
                     End If
 
-                    If opts.c8d03711ec30f119568d8d308ba71abf7 <> 0 Then
-                        If opts.c707e1e12ab556973b91cae842d2b6573 <> 0 Then
+                    If opts.DoOddsRatioTests <> 0 Then
+                        If opts.DoAsymptoticTests <> 0 Then
                             testNumber = 85
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             testNumber = 86
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         End If
-                        If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                            If opts.cb996eaed411814c3c4b05cfdbb5d1a14 <> 0 Then
+                        If opts.DoExactTests <> 0 Then
+                            If opts.DoExactOddsFM <> 0 Then
                                 testNumber = 95
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.c7fbdf1b7e9bd0647b667f6b663266b2a <> 0 Then
+                            If opts.DoExactOddsMN <> 0 Then
                                 testNumber = 96
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
                         End If
                     End If
 
                     ' Second trio for the odds ratio section: tests 133 to 196 run with these
                     ' values.
-                    opts.ce2301b5be575944915bca95b9e27d0fe.cbecb62b07884bee5271475adb21e7cc7 = opts.c631f1f7157f2a9a80228cceff4d69fdb
-                    opts.ce2301b5be575944915bca95b9e27d0fe.ce00ee8455c140746115b80825a0023ac = opts.cd7608fc329de7adad6f4571a82cd7bcc
-                    opts.ce2301b5be575944915bca95b9e27d0fe.c5a568cbe159aafb46b1913baf0574b44 = opts.cc5ced84d05c4ed8b41e766cf05e09755
+                    opts.HypothesisRow.NullDifference = opts.OddsSectionDifference2
+                    opts.HypothesisRow.NullRatio = opts.OddsSectionRatio2
+                    opts.HypothesisRow.NullOddsRatio = opts.OddsSectionOddsRatio2
 
-                    If opts.cd988937fe40b2de69cf2b7ca13afb3d3 <> 0 Then
+                    If opts.DoDifferenceTests <> 0 Then
                         testNumber = 133
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 151
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 157
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
-                        If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                            If opts.c8db94bc641ff7676491e3d8d3f4be319 <> 0 Then
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
+                        If opts.DoExactTests <> 0 Then
+                            If opts.DoExactDiffFM <> 0 Then
                                 testNumber = 135
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.c40264372bdfef5e36352a1746a609764 <> 0 Then
+                            If opts.DoExactDiffMN <> 0 Then
                                 testNumber = 161
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.cd01a0d4f5b52e7f0460837ada5b1b83b <> 0 Then
+                            If opts.DoExactDiffGN <> 0 Then
                                 testNumber = 162
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
                         End If
                     End If
 
-                    If opts.cb27bfec6da973f30f30bca27bb2fed34 <> 0 Then
+                    If opts.DoRatioTests <> 0 Then
                         testNumber = 134
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 154
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 160
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
-                        If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                            If opts.cdae12603e7efb07cb582d545c5a4551e <> 0 Then
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
+                        If opts.DoExactTests <> 0 Then
+                            If opts.DoExactRatioFM <> 0 Then
                                 testNumber = 163
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.cb45e009f80ad20b69efeea19d645a487 <> 0 Then
+                            If opts.DoExactRatioMN <> 0 Then
                                 testNumber = 136
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.c05782cb07ef4d8e6be644b36f6a87402 <> 0 Then
+                            If opts.DoExactRatioGN <> 0 Then
                                 testNumber = 164
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
                         End If
                     End If
 
-                    If opts.c8d03711ec30f119568d8d308ba71abf7 <> 0 Then
-                        If opts.c707e1e12ab556973b91cae842d2b6573 <> 0 Then
+                    If opts.DoOddsRatioTests <> 0 Then
+                        If opts.DoAsymptoticTests <> 0 Then
                             testNumber = 185
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             testNumber = 186
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         End If
-                        If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                            If opts.cb996eaed411814c3c4b05cfdbb5d1a14 <> 0 Then
+                        If opts.DoExactTests <> 0 Then
+                            If opts.DoExactOddsFM <> 0 Then
                                 testNumber = 195
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
-                            If opts.c7fbdf1b7e9bd0647b667f6b663266b2a <> 0 Then
+                            If opts.DoExactOddsMN <> 0 Then
                                 testNumber = 196
-                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                                HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                             End If
                         End If
                     End If
 
                     'Restore values changed above back to normal.
-                    opts.ce2301b5be575944915bca95b9e27d0fe.cbecb62b07884bee5271475adb21e7cc7 = savedValue1
-                    opts.ce2301b5be575944915bca95b9e27d0fe.ce00ee8455c140746115b80825a0023ac = savedValue2
-                    opts.ce2301b5be575944915bca95b9e27d0fe.c5a568cbe159aafb46b1913baf0574b44 = savedValue3
+                    opts.HypothesisRow.NullDifference = savedValue1
+                    opts.HypothesisRow.NullRatio = savedValue2
+                    opts.HypothesisRow.NullOddsRatio = savedValue3
                 End If
             End If
 
             ' This last block runs with the three fields as copied at the top, because both
             ' sections restore them before ending.
-            If opts.c324b5a93a2823916d1fb6ead8e773191 <> 0 Then
-                If opts.cd988937fe40b2de69cf2b7ca13afb3d3 <> 0 Then
-                    If opts.c707e1e12ab556973b91cae842d2b6573 <> 0 Then
+            If opts.EquivalenceSection <> 0 Then
+                If opts.DoDifferenceTests <> 0 Then
+                    If opts.DoAsymptoticTests <> 0 Then
                         testNumber = 45
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 73
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 74
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                     End If
-                    If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                        If opts.c8db94bc641ff7676491e3d8d3f4be319 <> 0 Then
+                    If opts.DoExactTests <> 0 Then
+                        If opts.DoExactDiffFM <> 0 Then
                             testNumber = 47
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         End If
-                        If opts.c40264372bdfef5e36352a1746a609764 <> 0 Then
+                        If opts.DoExactDiffMN <> 0 Then
                             testNumber = 75
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         End If
-                        If opts.cd01a0d4f5b52e7f0460837ada5b1b83b <> 0 Then
+                        If opts.DoExactDiffGN <> 0 Then
                             testNumber = 76
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         End If
                     End If
                 End If
 
-                If opts.cb27bfec6da973f30f30bca27bb2fed34 <> 0 Then
-                    If opts.c707e1e12ab556973b91cae842d2b6573 <> 0 Then
+                If opts.DoRatioTests <> 0 Then
+                    If opts.DoAsymptoticTests <> 0 Then
                         testNumber = 77
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 46
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 78
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                     End If
-                    If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                        If opts.cdae12603e7efb07cb582d545c5a4551e <> 0 Then
+                    If opts.DoExactTests <> 0 Then
+                        If opts.DoExactRatioFM <> 0 Then
                             testNumber = 79
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         End If
-                        If opts.cb45e009f80ad20b69efeea19d645a487 <> 0 Then
+                        If opts.DoExactRatioMN <> 0 Then
                             testNumber = 48
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         End If
-                        If opts.c05782cb07ef4d8e6be644b36f6a87402 <> 0 Then
+                        If opts.DoExactRatioGN <> 0 Then
                             testNumber = 80
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         End If
                     End If
                 End If
 
-                If opts.c8d03711ec30f119568d8d308ba71abf7 <> 0 Then
-                    If opts.c707e1e12ab556973b91cae842d2b6573 <> 0 Then
+                If opts.DoOddsRatioTests <> 0 Then
+                    If opts.DoAsymptoticTests <> 0 Then
                         testNumber = 87
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         testNumber = 88
-                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                        HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                     End If
-                    If opts.c83adc4c738f4f1ced24ff5c6ea7b25a1 <> 0 Then
-                        If opts.cb996eaed411814c3c4b05cfdbb5d1a14 <> 0 Then
+                    If opts.DoExactTests <> 0 Then
+                        If opts.DoExactOddsFM <> 0 Then
                             testNumber = 89
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         End If
-                        If opts.c7fbdf1b7e9bd0647b667f6b663266b2a <> 0 Then
+                        If opts.DoExactOddsMN <> 0 Then
                             testNumber = 90
-                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.cd934bff63f9d80635c586303f029540c, opts.ced2d0391d8d26a3094fccf5f3f2e600e, opts.c983c09b2583b5230b9ec292650216dab, opts.c6f7086f250b6875b06ed751866e5284c, opts.ce2301b5be575944915bca95b9e27d0fe, opts.c3f6f3f3a06c141041dcca45a14c35ada, panel)
+                            HypothesisCalculator.FillHypothesisRow(testNumber, opts.RatioSection, opts.OddsSection, opts.EqualitySection, opts.ReservedSection, opts.HypothesisRow, opts.TestRows, panel)
                         End If
                     End If
                 End If

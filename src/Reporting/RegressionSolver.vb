@@ -299,7 +299,7 @@ Module RegressionSolver
         Dim total As Double = TotalSS(mr)
         Dim cols(mr.NAX) As Integer
         For t As Integer = 1 + mr.Mdl.Intercept To mr.Mdl.NumTerms
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             Dim m As Integer = 0
             For k As Integer = 1 To mr.NAX
                 If mr.Mdl.df(mr.i(k) + mr.Mdl.Intercept).Term <> t Then
@@ -389,7 +389,7 @@ Module RegressionSolver
             mr.PS(1).NumXs = 1
         End If
         For size As Integer = mr.Mdl.Intercept + 1 To mr.SSMaxVars
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             Dim bestTerm As Integer = 0
             For t As Integer = 1 + mr.Mdl.Intercept To numTerms
                 If mr.Mdl.Terms(t).NumDF = 0 OrElse LogLinearModelHelpers.IsTermReadyToAdd(t, mr.Hierarchical, mr.Mdl, status) <> 1 Then Continue For
@@ -694,29 +694,29 @@ Module RegressionSolver
     ''' the fit (CorrEv(1 To NAX), CorrEvC(position, eigenvalue)) and of their scaled raw cross
     ''' products with the intercept (AxxEv(1 To NAX1), AxxEvC; position NAX1 the intercept).
     ''' </summary>
-    Sub CalcAltN4(ByRef mr As BootSettings.MRType)
+    Sub ComputeCollinearityEigen(ByRef mr As BootSettings.MRType)
         Eigen(mr, mr.Mat.Corr, mr.NAX, mr.Mat.CorrEv, mr.Mat.CorrEvC)
         Eigen(mr, mr.Mat.Axx, mr.NAX1, mr.Mat.AxxEv, mr.Mat.AxxEvC)
     End Sub
 
     Sub PrepareMatrices(ByRef mr As BootSettings.MRType)
-        CalcAltN4(mr)
+        ComputeCollinearityEigen(mr)
     End Sub
 
     Sub PrepareCorrelations(ByRef mr As BootSettings.MRType)
-        CalcAltN4(mr)
+        ComputeCollinearityEigen(mr)
     End Sub
 
     Sub PrepareResidualPlots(ByRef mr As BootSettings.MRType)
-        CalcAltN4(mr)
+        ComputeCollinearityEigen(mr)
     End Sub
 
     Sub AdjustVariables(ByRef mr As BootSettings.MRType)
-        CalcAltN4(mr)
+        ComputeCollinearityEigen(mr)
     End Sub
 
     Sub ComputeSectionMeasures(ByRef mr As BootSettings.MRType)
-        CalcAltN4(mr)
+        ComputeCollinearityEigen(mr)
     End Sub
 
 End Module

@@ -245,7 +245,7 @@ Partial Friend NotInheritable Class ReportBuilder21
 
         Call ValueTools.LoadInstructions(procIndex, _headerNames)
 
-        Call ProgressReporter.DoEvents2()
+        Call ProgressReporter.DoEvents()
 
 
         Call LoadReportSettings()
@@ -313,7 +313,7 @@ Partial Friend NotInheritable Class ReportBuilder21
 
             If _solverMode = 1 Then
                 NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(1288790) & LabelIndex)
-                WriteReport2()
+                WriteAdjustmentRules()
             End If
 
             If _stageIndex = 1 Then

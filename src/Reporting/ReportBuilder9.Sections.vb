@@ -100,7 +100,7 @@ Partial Friend NotInheritable Class ReportBuilder9
         ReportPrinter.ApplyTabStops(Rulers(1), CurrentHeight)
         ReportPrinter.ApplyFormatting(CurrentHeight, 1, 1)
         CurrentHeight.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(Labels06(5), 0, CurrentHeight)
+        ReportPrinter.WriteSectionTitle(Labels06(5), 0, CurrentHeight)
         ReportPrinter.AddSectionEntry(5, 5, Number74, SectionLists)
         ReportPrinter.ApplyFormatting(CurrentHeight, 0, 0)
         ReportPrinter.ApplyTabStops(Rulers(2), CurrentHeight)
@@ -114,7 +114,7 @@ Partial Friend NotInheritable Class ReportBuilder9
     ''' The variance components: for each source of BuildSectionTable its variance estimate with
     ''' its (1 - Real30) confidence limits and its share of the total variance.
     ''' </summary>
-    Private Sub BuildReport4()
+    Private Sub WriteVarianceComponents()
         Dim sources() As String = {Text15, StringTable.GetString(1070504), StringTable.GetString(1070316), StringTable.GetString(1070375), StringTable.GetString(1070406), StringTable.GetString(1070433), StringTable.GetString(1070448)}
         Dim lower() As Double = {Samples08(1), Samples08(2), Samples08(3), Real23, Samples08(4), Real20, Real14}
         Dim estimate() As Double = {Samples02(1), Samples02(2), Samples02(3), Real24, Samples02(4), Real21, Real15}
@@ -125,7 +125,7 @@ Partial Friend NotInheritable Class ReportBuilder9
         ReportPrinter.ApplyTabStops(Rulers(8), CurrentHeight)
         ReportPrinter.ApplyFormatting(CurrentHeight, 1, 1)
         CurrentHeight.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle2(Labels06(4), 0, CurrentHeight)
+        ReportPrinter.WriteSectionTitle(Labels06(4), 0, CurrentHeight)
         ReportPrinter.AddSectionEntry(4, 4, Number74, SectionLists)
         ReportPrinter.Invoke(Labels06(30), 0, StringTable.GetString(416322) & CStr(100 * (1 - Real30)) & StringTable.GetString(29085), 0, StringTable.GetString(670495), 0, StringTable.GetString(416393) & CStr(100 * (1 - Real30)) & StringTable.GetString(29085), 0, StringTable.GetString(804509), 0, CurrentHeight)
         ReportPrinter.ApplyFormatting(CurrentHeight, 0, 0)

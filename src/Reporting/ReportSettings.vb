@@ -324,7 +324,6 @@ Module ReportSettings
     Public ReadOnly TempDirectory As String = TempFolder
     Public ReadOnly OutputPath As String = TempFolder
     Public ReadOnly dropboxLocation As String = TempFolder
-    Public ReadOnly CurrDir As String = TempFolder
     Public ReadOnly TempExtension As String = ".tmp"
 
 #End Region
@@ -398,12 +397,6 @@ Module ReportSettings
     End Property
 
     Public ReadOnly Property ComponentPanels As PanelFrm()
-        Get
-            Return PanelForms
-        End Get
-    End Property
-
-    Public ReadOnly Property checksave As PanelFrm()
         Get
             Return PanelForms
         End Get
@@ -607,7 +600,7 @@ Module ReportSettings
 #Region "Report text and layout"
 
     ''' <summary>
-    ''' Texts of numbered program messages. The first commit gives no string for them, so each
+    ''' Texts of numbered program messages. The program holds no string for them, so each
     ''' reads as a neutral placeholder naming its number.
     ''' </summary>
     Public ReadOnly MessageTexts() As String = Enumerable.Range(0, 600).Select(Function(i) "[" & CStr(i) & "]").ToArray()
@@ -681,12 +674,6 @@ Module ReportSettings
     End Property
 
     Public ReadOnly Property SerialCorrelationCutoff As String
-        Get
-            Return ValueNotAvailable
-        End Get
-    End Property
-
-    Public ReadOnly Property ErrorBar As String
         Get
             Return ValueNotAvailable
         End Get
@@ -897,7 +884,7 @@ Module ReportSettings
     Public TextQuality As Integer = Drawing.Text.TextRenderingHint.AntiAlias
     Public OutputTextRenderingHint As Drawing.Text.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAlias
 
-    Public Property c39e33c964c7f1275d301700125c0b809 As Integer
+    Public Property TextRenderingQuality As Integer
         Get
             Return TextQuality
         End Get
@@ -945,45 +932,15 @@ Module ReportSettings
         End Get
     End Property
 
-    Public ReadOnly Property MaxDataValues As Integer
-        Get
-            Return DurbinWatsonMaxN
-        End Get
-    End Property
-
-    Public ReadOnly Property MaxRows_ As Integer
-        Get
-            Return DurbinWatsonMaxN
-        End Get
-    End Property
-
-    Public ReadOnly Property TempInt As Integer
-        Get
-            Return DurbinWatsonMaxN
-        End Get
-    End Property
-
     ''' <summary>The largest group an exact (enumerating) test takes.</summary>
     Public MaxGroupSize As Integer = 10000
-
-    Public ReadOnly Property fnblkdim As Integer
-        Get
-            Return MaxGroupSize
-        End Get
-    End Property
 
     Public MaxSteps As Integer = 50
 
     ''' <summary>The most groups a plot legend lists one by one; the last gets a trailing note.</summary>
     Public MaxLegendRows As Integer = 20
 
-    Public ReadOnly Property Legend_Grouping_None As Integer
-        Get
-            Return MaxLegendRows
-        End Get
-    End Property
-
-    Public ReadOnly Property cc53caf646c9bb3b6f555269dc7d8cf3c As Integer
+    Public ReadOnly Property LegendGroupLimit As Integer
         Get
             Return MaxLegendRows
         End Get
@@ -994,7 +951,7 @@ Module ReportSettings
     Public ReadOnly TempSymSize As Double = 5
     ''' <summary>The radius of a pie slice of standard size; its labels take 9 points there.</summary>
     Public ReadOnly SliceRadiusFactor As Single = 30
-    Public ReadOnly c7b54bb0f409470abe26def15cdc43177 As Double = 30
+    Public ReadOnly PieSizeFactor As Double = 30
     Public PlotMethod As DrawOrderMode = DrawOrderMode.Symbols
     Public LegendMode As Integer
     Public AllowDoEvents As Boolean = True

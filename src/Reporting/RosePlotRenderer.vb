@@ -12,7 +12,7 @@ Namespace Reporting
             Dim rowIndex, xIntsOnly, yIntsOnly, firstRow, group, point As Integer
             Dim xMin, xMax, yMin, yMax As Double
 
-            labels.c47220991fccaae72dc4658ccf2322dd2()
+            labels.Reset()
 
             plotIn.SPL.Labels = DirectCast(labels.Clone(), ScatterPlots.LabelSubstitutesType)
 
@@ -48,7 +48,7 @@ Namespace Reporting
 
                         If limits.Custom Then
                             ' yIntsOnly is passed as a Boolean, nonzero meaning True.
-                            .Y = AxisUtil.c08c2932286bed3807cd8bfc1160cb782(yMin, yMax, yIntsOnly <> 0)
+                            .Y = AxisUtil.RandomBetween(yMin, yMax, yIntsOnly <> 0)
                         Else
                             ' Sample angles grow with the group and the row. For 2 groups of 3
                             ' points, group 1 row 2 gives 1*2*567/6 = 189, and group 2 row 5 gives
@@ -81,16 +81,16 @@ Namespace Reporting
             Dim yValue As Double
             Dim commentIndex As Integer
 
-            plot.Meta.cece52caa8bd58ff0c8649637cc8e17c0(plot.PD.Orientation)
+            plot.Meta.SetOrientation(plot.PD.Orientation)
 
-            plot.PD.c0185d3d3b167029fca4d233eb6979518()
+            plot.PD.SetDefaults()
 
-            If FileHelper.c8c2fdd92637b180d1cc492db69196b43(plotIn.SPL.MetaFileName) Then FileHelper.c07fc2e1670ef3af8f4b40c31c2fe1442(plotIn.SPL.MetaFileName)
+            If FileHelper.FileIsPresent(plotIn.SPL.MetaFileName) Then FileHelper.RemoveFile(plotIn.SPL.MetaFileName)
             plot.MFName = plotIn.SPL.MetaFileName
 
             ' All drawing goes through gr into this metafile. A Nothing result ends the sub with
             ' MFName already set.
-            Using mf As System.Drawing.Imaging.Metafile = AxisUtil.cb740bd7afadfaf83aa66eaee49058d4c(plot.MFName)
+            Using mf As System.Drawing.Imaging.Metafile = AxisUtil.NewMetafile(plot.MFName)
 
                 If IsNothing(mf) Then
                     Exit Sub
@@ -98,15 +98,15 @@ Namespace Reporting
 
                 Using gr As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(mf)
                     gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
-                    gr.TextRenderingHint = CType(ReportSettings.c39e33c964c7f1275d301700125c0b809, System.Drawing.Text.TextRenderingHint)
+                    gr.TextRenderingHint = CType(ReportSettings.TextRenderingQuality, System.Drawing.Text.TextRenderingHint)
 
                     'initialize the axes first
-                    AxisUtil.c3bf783d4e8bcc343af99aa1f88521212(plot.Axis(2), plot.Axis(0))
-                    AxisUtil.c3bf783d4e8bcc343af99aa1f88521212(plot.Axis(3), plot.Axis(1))
-                    AxisDrawer.cad850ce2810fcd52a344404918aa6b6e(2, plot.Axis(2))
-                    AxisDrawer.cad850ce2810fcd52a344404918aa6b6e(3, plot.Axis(3))
-                    AxisDrawer.cad850ce2810fcd52a344404918aa6b6e(0, plot.Axis(0))
-                    AxisDrawer.cad850ce2810fcd52a344404918aa6b6e(1, plot.Axis(1))
+                    AxisUtil.PairAxes(plot.Axis(2), plot.Axis(0))
+                    AxisUtil.PairAxes(plot.Axis(3), plot.Axis(1))
+                    AxisDrawer.PrepareAxis(2, plot.Axis(2))
+                    AxisDrawer.PrepareAxis(3, plot.Axis(3))
+                    AxisDrawer.PrepareAxis(0, plot.Axis(0))
+                    AxisDrawer.PrepareAxis(1, plot.Axis(1))
 
                     plot.PD.NumGroups = plotIn.SPL.NumGroups
 
@@ -115,12 +115,12 @@ Namespace Reporting
 
                     ' Only groups 1..lastGroup get symbol text. The extra string goes on the group
                     ' at the settings index, and only when the plot has more groups than that.
-                    lastGroup = MathHelper.c892e122f9952289c57b9f68b0111b745(ReportSettings.cc53caf646c9bb3b6f555269dc7d8cf3c, plot.PD.NumGroups)
+                    lastGroup = MathHelper.LesserOf(ReportSettings.LegendGroupLimit, plot.PD.NumGroups)
                     For group = 1 To lastGroup
                         plot.Symbols.Group(group).Text = plotIn.SPL.GroupName(group)
 
-                        If plot.PD.NumGroups > ReportSettings.cc53caf646c9bb3b6f555269dc7d8cf3c Then
-                            If group = ReportSettings.cc53caf646c9bb3b6f555269dc7d8cf3c Then plot.Symbols.Group(group).Text = plot.Symbols.Group(group).Text & StringTable.GetString(433444)
+                        If plot.PD.NumGroups > ReportSettings.LegendGroupLimit Then
+                            If group = ReportSettings.LegendGroupLimit Then plot.Symbols.Group(group).Text = plot.Symbols.Group(group).Text & StringTable.GetString(433444)
                         End If
                     Next
 
@@ -155,10 +155,10 @@ Namespace Reporting
 
                     For row = 1 To plotIn.SPL.NumRows
                         With plotIn.XYData(row)
-                            PlotWriter2.c9bd242a6a2daade2fd100512f01d9133(.X, xScale, xMinPlot, xMaxPlot, xValue, xValid)
+                            PlotWriter2.CheckAxisValue(.X, xScale, xMinPlot, xMaxPlot, xValue, xValid)
                             ' Y is given the widest bounds, so only X is limited to the plot range
                             ' of Axis(3).
-                            PlotWriter2.c9bd242a6a2daade2fd100512f01d9133(.Y, yScale, -1.0E+308, 1.0E+308, yValue, yValid)
+                            PlotWriter2.CheckAxisValue(.Y, yScale, -1.0E+308, 1.0E+308, yValue, yValid)
                         End With
 
                         If yValid And xValid Then
@@ -213,7 +213,7 @@ Namespace Reporting
                     '********************************************************************
                     'set up plot and scaling parms
 
-                    AxisDrawer.c10d99aac9d145e30cfc59d51cf273802(plot)
+                    AxisDrawer.InitializeRosePlot(plot)
 
                     ' PD.N is the number of valid points kept, not NumRows. The draw subs loop
                     ' over 1..PD.N.
@@ -221,33 +221,33 @@ Namespace Reporting
                     plot.PD.LogScale(plot.PD.iX) = plot.Axis(2).Scale
                     plot.PD.LogScale(plot.PD.iY) = plot.Axis(0).Scale
 
-                    AxisUtil.ca2b7e85a0cbbb2e9d2fa7a3a7e159de1(plot.Axis(2), plot.Axis(3), xMin, xMax)
-                    AxisUtil.ca2b7e85a0cbbb2e9d2fa7a3a7e159de1(plot.Axis(0), plot.Axis(1), yMin, yMax)
+                    AxisUtil.SetAxisPairRange(plot.Axis(2), plot.Axis(3), xMin, xMax)
+                    AxisUtil.SetAxisPairRange(plot.Axis(0), plot.Axis(1), yMin, yMax)
 
                     'load up the labels
-                    PlotWriter2.c4f6bfb85a921df068b5a70d257c8a2fd(plot.Axis(2).Label, plotIn.SPL)
-                    PlotWriter2.c4f6bfb85a921df068b5a70d257c8a2fd(plot.Axis(3).Label, plotIn.SPL)
+                    PlotWriter2.SubstituteLabelText(plot.Axis(2).Label, plotIn.SPL)
+                    PlotWriter2.SubstituteLabelText(plot.Axis(3).Label, plotIn.SPL)
 
-                    PlotWriter2.c4f6bfb85a921df068b5a70d257c8a2fd(plot.Axis(0).Label, plotIn.SPL)
-                    PlotWriter2.c4f6bfb85a921df068b5a70d257c8a2fd(plot.Axis(1).Label, plotIn.SPL)
+                    PlotWriter2.SubstituteLabelText(plot.Axis(0).Label, plotIn.SPL)
+                    PlotWriter2.SubstituteLabelText(plot.Axis(1).Label, plotIn.SPL)
 
-                    PlotWriter2.c4f6bfb85a921df068b5a70d257c8a2fd(plot.Labs.Title1(2), plotIn.SPL)
-                    PlotWriter2.c4f6bfb85a921df068b5a70d257c8a2fd(plot.Labs.Title2(2), plotIn.SPL)
-                    PlotWriter2.c4f6bfb85a921df068b5a70d257c8a2fd(plot.Labs.Title1(3), plotIn.SPL)
-                    PlotWriter2.c4f6bfb85a921df068b5a70d257c8a2fd(plot.Labs.Title2(3), plotIn.SPL)
+                    PlotWriter2.SubstituteLabelText(plot.Labs.Title1(2), plotIn.SPL)
+                    PlotWriter2.SubstituteLabelText(plot.Labs.Title2(2), plotIn.SPL)
+                    PlotWriter2.SubstituteLabelText(plot.Labs.Title1(3), plotIn.SPL)
+                    PlotWriter2.SubstituteLabelText(plot.Labs.Title2(3), plotIn.SPL)
 
-                    PlotWriter2.c4f6bfb85a921df068b5a70d257c8a2fd(plot.Labs.Title1(0), plotIn.SPL)
-                    PlotWriter2.c4f6bfb85a921df068b5a70d257c8a2fd(plot.Labs.Title2(0), plotIn.SPL)
-                    PlotWriter2.c4f6bfb85a921df068b5a70d257c8a2fd(plot.Labs.Title1(1), plotIn.SPL)
-                    PlotWriter2.c4f6bfb85a921df068b5a70d257c8a2fd(plot.Labs.Title2(1), plotIn.SPL)
+                    PlotWriter2.SubstituteLabelText(plot.Labs.Title1(0), plotIn.SPL)
+                    PlotWriter2.SubstituteLabelText(plot.Labs.Title2(0), plotIn.SPL)
+                    PlotWriter2.SubstituteLabelText(plot.Labs.Title1(1), plotIn.SPL)
+                    PlotWriter2.SubstituteLabelText(plot.Labs.Title2(1), plotIn.SPL)
 
                     Dim comment As Integer
                     For comment = 1 To plot.Labs.NumComments
-                        PlotWriter2.c4f6bfb85a921df068b5a70d257c8a2fd(plot.Labs.Comments(comment), plotIn.SPL)
+                        PlotWriter2.SubstituteLabelText(plot.Labs.Comments(comment), plotIn.SPL)
                     Next
 
-                    PlotWriter2.c4f6bfb85a921df068b5a70d257c8a2fd(plot.Legend.Label, plotIn.SPL)
-                    PlotWriter2.c4f6bfb85a921df068b5a70d257c8a2fd(plot.Legend.Label2, plotIn.SPL)
+                    PlotWriter2.SubstituteLabelText(plot.Legend.Label, plotIn.SPL)
+                    PlotWriter2.SubstituteLabelText(plot.Legend.Label2, plotIn.SPL)
 
                     If worker.CancellationPending Then
                         Exit Sub
@@ -256,10 +256,10 @@ Namespace Reporting
                     '********************************************************************
                     'scale all the axes here
 
-                    PlotWriter2.cd77c8597db25cb0f9989046a7941ac15(plot.Axis(0))
-                    PlotWriter2.cd77c8597db25cb0f9989046a7941ac15(plot.Axis(1))
-                    PlotWriter2.cd77c8597db25cb0f9989046a7941ac15(plot.Axis(2))
-                    PlotWriter2.cd77c8597db25cb0f9989046a7941ac15(plot.Axis(3))
+                    PlotWriter2.FormatAxis(plot.Axis(0))
+                    PlotWriter2.FormatAxis(plot.Axis(1))
+                    PlotWriter2.FormatAxis(plot.Axis(2))
+                    PlotWriter2.FormatAxis(plot.Axis(3))
 
                     'save off results in meta parms
                     plot.Meta.Max(plot.Meta.iX) = plot.Axis(2).Ref.Maximum
@@ -272,21 +272,21 @@ Namespace Reporting
 
                     axisText = ""
 
-                    AxisDrawer.c92662a0f2a696c69f12d1cf14ae7df81(plot.Axis(0), axisText, gr)
-                    AxisDrawer.c92662a0f2a696c69f12d1cf14ae7df81(plot.Axis(1), axisText, gr)
+                    AxisDrawer.MeasureAxisLabels(plot.Axis(0), axisText, gr)
+                    AxisDrawer.MeasureAxisLabels(plot.Axis(1), axisText, gr)
 
-                    AxisDrawer.c92662a0f2a696c69f12d1cf14ae7df81(plot.Axis(3), axisText, gr)
-                    AxisDrawer.c92662a0f2a696c69f12d1cf14ae7df81(plot.Axis(2), axisText, gr)
+                    AxisDrawer.MeasureAxisLabels(plot.Axis(3), axisText, gr)
+                    AxisDrawer.MeasureAxisLabels(plot.Axis(2), axisText, gr)
 
-                    AxisUtil.c24e1aadce334eec5378ca47147037b5f(plot.NumExtraLines, plot.ExtraLines, plot.ExtraLineAddEnds, plot.GridLine1(0), plot.GridLine2(0), plot.GridLine1(1), plot.GridLine2(1))
+                    AxisUtil.AddExtraLines(plot.NumExtraLines, plot.ExtraLines, plot.ExtraLineAddEnds, plot.GridLine1(0), plot.GridLine2(0), plot.GridLine1(1), plot.GridLine2(1))
                     '********************************************************************
                     'set up legend info
 
-                    LegendDrawer.c5ec078903dcc18896c9dc8c9eb47e111(plot.PD.NumGroups, plot.Legend)
+                    LegendDrawer.StartLegend(plot.PD.NumGroups, plot.Legend)
 
-                    LegendDrawer.c5ae6154d98cd51e1b1b330e4479b1c17(1, plot.Legend, gr)
+                    LegendDrawer.MeasureLegendTitle(1, plot.Legend, gr)
 
-                    LegendDrawer.c46b56d8d4936a2c8c608fc54b7625930(1, plot, gr)
+                    LegendDrawer.BuildRoseLegendEntries(1, plot, gr)
 
                     ' ReDim without Preserve discards the existing entries. The array is sized
                     ' from NumEntries as it stands after the first pass above, plus 10 slots. The
@@ -294,9 +294,9 @@ Namespace Reporting
                     ' order.
                     ReDim plot.Legend.Entry(plot.Legend.NumEntries + 10)
 
-                    LegendDrawer.c46b56d8d4936a2c8c608fc54b7625930(2, plot, gr)
+                    LegendDrawer.BuildRoseLegendEntries(2, plot, gr)
 
-                    LegendDrawer.cfccf5fe6f897ac0323c2047997110856(plot.PD.DataWidth, plot.PD.DataHeight, plot.Legend)
+                    LegendDrawer.LayOutLegend(plot.PD.DataWidth, plot.PD.DataHeight, plot.Legend)
 
                     If worker.CancellationPending Then
                         Exit Sub
@@ -305,7 +305,7 @@ Namespace Reporting
                     '********************************************************************
                     'set up meta parms
 
-                    PlotMath.cea16cbd9a57512547fe928ba1d9a4269(plot, gr)
+                    PlotMath.ComputeRoseLayout(plot, gr)
 
                     Dim innerLeft, innerRight, innerTop, innerBottom As Integer
 
@@ -313,11 +313,11 @@ Namespace Reporting
                     'draw background and frame here
 
                     If plot.PD.ShowBackgroundFill Then
-                        PlotShapeDrawer.c2e413048add5e499decdf89b69623e8e(plot.PD.BackgroundTransparency, plot.PD.BackgroundFill, 0, plot.Meta.RightEdge, 0, plot.Meta.Bottom, gr)
+                        PlotShapeDrawer.FillArea(plot.PD.BackgroundTransparency, plot.PD.BackgroundFill, 0, plot.Meta.RightEdge, 0, plot.Meta.Bottom, gr)
                     End If
 
                     If plot.PD.ShowBackgroundFrame Then
-                        PlotShapeDrawer.cb69f1cdcfb89b4e8d8e7ef5fdfb35635(plot.PD.BackgroundFrame.Group(0).Transparency, plot.PD.BackgroundFrame, 0, plot.Meta.RightEdge, 0, plot.Meta.Bottom, gr)
+                        PlotShapeDrawer.DrawFrameAtTransparency(plot.PD.BackgroundFrame.Group(0).Transparency, plot.PD.BackgroundFrame, 0, plot.Meta.RightEdge, 0, plot.Meta.Bottom, gr)
                     End If
 
                     ' iExtend indices differ from AxisLoc indices on the vertical edges: the top
@@ -329,14 +329,14 @@ Namespace Reporting
                     innerBottom = plot.Meta.AxisLoc(3) + plot.Meta.iExtend(2)
 
                     If plot.PD.ShowInteriorFill Then
-                        PlotShapeDrawer.c2e413048add5e499decdf89b69623e8e(plot.PD.InteriorTransparency, plot.PD.InteriorFill, innerLeft, innerRight, innerTop, innerBottom, gr)
+                        PlotShapeDrawer.FillArea(plot.PD.InteriorTransparency, plot.PD.InteriorFill, innerLeft, innerRight, innerTop, innerBottom, gr)
                     End If
 
                     '********************************************************************
                     'intercept and slope of axes map values to world coordinates
 
-                    PlotMath.c1eba0be73dbe58f5516a872bbc586323(plot.Meta.Min(plot.Meta.iY), plot.Meta.Max(plot.Meta.iY), plot.Meta.AxisLoc(3), plot.Meta.AxisLoc(2), plot.Meta.Intercept(plot.Meta.iY), plot.Meta.Slope(plot.Meta.iY))
-                    PlotMath.c1eba0be73dbe58f5516a872bbc586323(plot.Meta.Min(plot.Meta.iX), plot.Meta.Max(plot.Meta.iX), plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.Intercept(plot.Meta.iX), plot.Meta.Slope(plot.Meta.iX))
+                    PlotMath.MapRangeToPixels(plot.Meta.Min(plot.Meta.iY), plot.Meta.Max(plot.Meta.iY), plot.Meta.AxisLoc(3), plot.Meta.AxisLoc(2), plot.Meta.Intercept(plot.Meta.iY), plot.Meta.Slope(plot.Meta.iY))
+                    PlotMath.MapRangeToPixels(plot.Meta.Min(plot.Meta.iX), plot.Meta.Max(plot.Meta.iX), plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.Intercept(plot.Meta.iX), plot.Meta.Slope(plot.Meta.iX))
 
                     ' Each paired axis copies the same intercept and slope. Later code maps world
                     ' coordinates through Axis(2) and Axis(0) only and relies on them matching
@@ -360,10 +360,10 @@ Namespace Reporting
                         Exit Sub
                     End If
 
-                    PlotShapeDrawer.c3b168451964ac7f4ef3c664136a5cee1(-1, plot.Axis(0), plot.Meta, gr)
-                    PlotShapeDrawer.c3b168451964ac7f4ef3c664136a5cee1(-1, plot.Axis(1), plot.Meta, gr)
-                    PlotShapeDrawer.c3b168451964ac7f4ef3c664136a5cee1(-1, plot.Axis(2), plot.Meta, gr)
-                    PlotShapeDrawer.c3b168451964ac7f4ef3c664136a5cee1(-1, plot.Axis(3), plot.Meta, gr)
+                    PlotShapeDrawer.DrawAxisPart(-1, plot.Axis(0), plot.Meta, gr)
+                    PlotShapeDrawer.DrawAxisPart(-1, plot.Axis(1), plot.Meta, gr)
+                    PlotShapeDrawer.DrawAxisPart(-1, plot.Axis(2), plot.Meta, gr)
+                    PlotShapeDrawer.DrawAxisPart(-1, plot.Axis(3), plot.Meta, gr)
 
                     Dim orderStep, drawItem, commentLine As Integer
 
@@ -389,7 +389,7 @@ Namespace Reporting
                                 'draw legend here
                                 If plot.Legend.ShowLegend = 0 Then Continue For
 
-                                LegendDrawer.c3648ff010d925971c3f92b56912ee427(plot, gr)
+                                LegendDrawer.DrawRoseLegend(plot, gr)
 
                             Case 2
                                 '***********************************************************************
@@ -397,7 +397,7 @@ Namespace Reporting
 
                                 If plot.NumLines <= 0 Then Continue For
 
-                                Call PlotShapeDrawer.c49743d06f3a5e80db0b66eb831b0f40d(False, plot.NumLines, plot.Line, plot.Meta,
+                                Call PlotShapeDrawer.DrawUserLines(False, plot.NumLines, plot.Line, plot.Meta,
                                                                                         plot.Axis(0), plot.Axis(2), gr)
 
                             Case 3
@@ -445,17 +445,17 @@ Namespace Reporting
                                 '***********************************************************************
                                 'draw main titles here
 
-                                PlotWriter2.c3badc0a26adcba4d38ced8b61387e250(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title1(2), 2, plot.Labs.Title1(2), gr)
-                                PlotWriter2.c3badc0a26adcba4d38ced8b61387e250(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title2(2), 2, plot.Labs.Title2(2), gr)
+                                PlotWriter2.WriteHorizontalTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title1(2), 2, plot.Labs.Title1(2), gr)
+                                PlotWriter2.WriteHorizontalTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title2(2), 2, plot.Labs.Title2(2), gr)
 
-                                PlotWriter2.c3badc0a26adcba4d38ced8b61387e250(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title1(3), 3, plot.Labs.Title1(3), gr)
-                                PlotWriter2.c3badc0a26adcba4d38ced8b61387e250(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title2(3), 3, plot.Labs.Title2(3), gr)
+                                PlotWriter2.WriteHorizontalTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title1(3), 3, plot.Labs.Title1(3), gr)
+                                PlotWriter2.WriteHorizontalTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title2(3), 3, plot.Labs.Title2(3), gr)
 
-                                PlotWriter2.ceb6bd1686b192203adc794baacffbcfd(plot.Meta.Title1(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Labs.Title1(0), gr)
-                                PlotWriter2.ceb6bd1686b192203adc794baacffbcfd(plot.Meta.Title2(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Labs.Title2(0), gr)
+                                PlotWriter2.WriteVerticalTitle(plot.Meta.Title1(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Labs.Title1(0), gr)
+                                PlotWriter2.WriteVerticalTitle(plot.Meta.Title2(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Labs.Title2(0), gr)
 
-                                PlotWriter2.ceb6bd1686b192203adc794baacffbcfd(plot.Meta.Title1(1), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 1, plot.Labs.Title1(1), gr)
-                                PlotWriter2.ceb6bd1686b192203adc794baacffbcfd(plot.Meta.Title2(1), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 1, plot.Labs.Title2(1), gr)
+                                PlotWriter2.WriteVerticalTitle(plot.Meta.Title1(1), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 1, plot.Labs.Title1(1), gr)
+                                PlotWriter2.WriteVerticalTitle(plot.Meta.Title2(1), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 1, plot.Labs.Title2(1), gr)
 
                             Case 4
                                 '***********************************************************************
@@ -463,7 +463,7 @@ Namespace Reporting
                                 For commentLine = 1 To plot.Labs.NumComments
                                     ' Comments have no show flag; every comment 1..NumComments is
                                     ' drawn when item 4 comes up.
-                                    PlotShapeDrawer.c0c10bc283a54b134db61c3f16ee25a29(False, plot.Labs.Comments(commentLine), plot.Axis(0), plot.Axis(3), plot.Meta, gr)
+                                    PlotShapeDrawer.WriteComment(False, plot.Labs.Comments(commentLine), plot.Axis(0), plot.Axis(3), plot.Meta, gr)
                                 Next
 
                             Case 6
@@ -519,32 +519,32 @@ Namespace Reporting
             '********************************************************************
             'free memory not needed anymore
 
-            PlotWriter2.ca9370da11c757c5308fb5017e0144ded(plot.Axis(2).Label)
+            PlotWriter2.RestoreLabelText(plot.Axis(2).Label)
             ' These calls mirror the label calls made before scaling and run only when drawing
             ' reached the end without cancelling.
-            PlotWriter2.ca9370da11c757c5308fb5017e0144ded(plot.Axis(3).Label)
+            PlotWriter2.RestoreLabelText(plot.Axis(3).Label)
 
-            PlotWriter2.ca9370da11c757c5308fb5017e0144ded(plot.Axis(0).Label)
-            PlotWriter2.ca9370da11c757c5308fb5017e0144ded(plot.Axis(1).Label)
+            PlotWriter2.RestoreLabelText(plot.Axis(0).Label)
+            PlotWriter2.RestoreLabelText(plot.Axis(1).Label)
 
-            PlotWriter2.ca9370da11c757c5308fb5017e0144ded(plot.Labs.Title1(2))
-            PlotWriter2.ca9370da11c757c5308fb5017e0144ded(plot.Labs.Title2(2))
+            PlotWriter2.RestoreLabelText(plot.Labs.Title1(2))
+            PlotWriter2.RestoreLabelText(plot.Labs.Title2(2))
 
-            PlotWriter2.ca9370da11c757c5308fb5017e0144ded(plot.Labs.Title1(3))
-            PlotWriter2.ca9370da11c757c5308fb5017e0144ded(plot.Labs.Title2(3))
+            PlotWriter2.RestoreLabelText(plot.Labs.Title1(3))
+            PlotWriter2.RestoreLabelText(plot.Labs.Title2(3))
 
-            PlotWriter2.ca9370da11c757c5308fb5017e0144ded(plot.Labs.Title1(0))
-            PlotWriter2.ca9370da11c757c5308fb5017e0144ded(plot.Labs.Title2(0))
+            PlotWriter2.RestoreLabelText(plot.Labs.Title1(0))
+            PlotWriter2.RestoreLabelText(plot.Labs.Title2(0))
 
-            PlotWriter2.ca9370da11c757c5308fb5017e0144ded(plot.Labs.Title1(1))
-            PlotWriter2.ca9370da11c757c5308fb5017e0144ded(plot.Labs.Title2(1))
+            PlotWriter2.RestoreLabelText(plot.Labs.Title1(1))
+            PlotWriter2.RestoreLabelText(plot.Labs.Title2(1))
 
             For commentIndex = 1 To plot.Labs.NumComments
-                PlotWriter2.ca9370da11c757c5308fb5017e0144ded(plot.Labs.Comments(commentIndex))
+                PlotWriter2.RestoreLabelText(plot.Labs.Comments(commentIndex))
             Next
 
-            PlotWriter2.ca9370da11c757c5308fb5017e0144ded(plot.Legend.Label)
-            PlotWriter2.ca9370da11c757c5308fb5017e0144ded(plot.Legend.Label2)
+            PlotWriter2.RestoreLabelText(plot.Legend.Label)
+            PlotWriter2.RestoreLabelText(plot.Legend.Label2)
 
         End Sub
 
@@ -573,13 +573,13 @@ Namespace Reporting
                     ' Valid is 0 or 1, so the product is nonzero only for an active reference with
                     ' numeric X and Y.
                     If .Active * .Valid Then
-                        xWorld = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(CDbl(plot.ExtraSymbols.Ref(symbolIndex).LocationX), plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-                        yWorld = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(CDbl(plot.ExtraSymbols.Ref(symbolIndex).LocationY), plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+                        xWorld = AxisUtil.AxisScale(CDbl(plot.ExtraSymbols.Ref(symbolIndex).LocationX), plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+                        yWorld = AxisUtil.AxisScale(CDbl(plot.ExtraSymbols.Ref(symbolIndex).LocationY), plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
 
-                        xPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(xWorld, xWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-                        yPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(yWorld, yWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+                        xPixel = PlotMath.WorldToPixel(xWorld, xWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+                        yPixel = PlotMath.WorldToPixel(yWorld, yWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
 
-                        PlotShapeDrawer.cd8d3f2b71349b0f2ecbb11e9e9d1abc4(plot.ExtraSymbols.Group(symbolIndex), xPixel, yPixel, gr)
+                        PlotShapeDrawer.DrawSymbolAt(plot.ExtraSymbols.Group(symbolIndex), xPixel, yPixel, gr)
                     End If
                 End With
 
@@ -635,14 +635,14 @@ Namespace Reporting
             'zero out the group statistics
             For statIndex = 0 To numGroups
                 With stats(statIndex)
-                    .c88928f915d7583e2649a99221c58e728 = 0
-                    .c0b4c7760eb05eca1e993266b94bfd2a7 = 0.0
-                    .ce60de715f52663d353aa66b10f9c454b = 0.0
-                    .c97e63d04db660cd7548646d9156af8f2 = 0.0
-                    .c1263361946712404c34b25c2f34b2a8e = 0.0
-                    .ca131b048553aca538036f347c256dc43 = 0.0
-                    .ce29c33727abdf9eeddf1bfabdb7af7ae = 0.0
-                    .cb6f75f4ee5da7ea84234feaf39754242 = 0.0
+                    .N = 0
+                    .TotalX = 0.0
+                    .TotalY = 0.0
+                    .TotalXY = 0.0
+                    .TotalXX = 0.0
+                    .TotalYY = 0.0
+                    .UnusedTotal1 = 0.0
+                    .UnusedTotal2 = 0.0
                 End With
             Next
 
@@ -658,7 +658,7 @@ Namespace Reporting
             sortY = False
             unusedFlag1 = False
 
-            counter.c142bc75dc975d24f21cbc2d3bf3732ff = 0
+            counter.Count = 0
             If sortX Then
                 ReDim sortedX(numPoints)
                 ReDim sortedXRows(numPoints)
@@ -678,8 +678,8 @@ Namespace Reporting
                     If worker.CancellationPending Then Exit Sub
                 End If
                 With points(rowIndex)
-                    xValue = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(.X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-                    yValue = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(.Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+                    xValue = AxisUtil.AxisScale(.X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+                    yValue = AxisUtil.AxisScale(.Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
 
                     group = Math.Abs(.Group)
                 End With
@@ -688,37 +688,37 @@ Namespace Reporting
                 ' -1.7E+308 is the missing-value marker; rows carrying it on either axis are left
                 ' out of the sums.
                 If xValue <> -1.7E+308 And yValue <> -1.7E+308 Then
-                    counter.c142bc75dc975d24f21cbc2d3bf3732ff = counter.c142bc75dc975d24f21cbc2d3bf3732ff + 1
+                    counter.Count = counter.Count + 1
 
                     If sortX Then
-                        sortedX(counter.c142bc75dc975d24f21cbc2d3bf3732ff) = xValue
-                        sortedXRows(counter.c142bc75dc975d24f21cbc2d3bf3732ff) = rowIndex
+                        sortedX(counter.Count) = xValue
+                        sortedXRows(counter.Count) = rowIndex
                     End If
 
                     If sortY Then
-                        sortedY(counter.c142bc75dc975d24f21cbc2d3bf3732ff) = yValue
-                        sortedYRows(counter.c142bc75dc975d24f21cbc2d3bf3732ff) = rowIndex
+                        sortedY(counter.Count) = yValue
+                        sortedYRows(counter.Count) = rowIndex
                     End If
 
                     With stats(group)
-                        .c88928f915d7583e2649a99221c58e728 += 1
-                        .c0b4c7760eb05eca1e993266b94bfd2a7 += xValue
-                        .ce60de715f52663d353aa66b10f9c454b += yValue
-                        .c97e63d04db660cd7548646d9156af8f2 += xValue * yValue
-                        .c1263361946712404c34b25c2f34b2a8e += xValue * xValue
-                        .ca131b048553aca538036f347c256dc43 += yValue * yValue
+                        .N += 1
+                        .TotalX += xValue
+                        .TotalY += yValue
+                        .TotalXY += xValue * yValue
+                        .TotalXX += xValue * xValue
+                        .TotalYY += yValue * yValue
                     End With
                 End If
             Next
 
             If sortX Then
-                ReDim xRanks(counter.c142bc75dc975d24f21cbc2d3bf3732ff)
-                ArraySorter.RankIndices(counter.c142bc75dc975d24f21cbc2d3bf3732ff, sortedX, xRanks)
+                ReDim xRanks(counter.Count)
+                ArraySorter.RankIndices(counter.Count, sortedX, xRanks)
             End If
 
             If sortY Then
-                ReDim yRanks(counter.c142bc75dc975d24f21cbc2d3bf3732ff)
-                ArraySorter.RankIndices(counter.c142bc75dc975d24f21cbc2d3bf3732ff, sortedY, yRanks)
+                ReDim yRanks(counter.Count)
+                ArraySorter.RankIndices(counter.Count, sortedY, yRanks)
             End If
 
             If worker.CancellationPending Then Exit Sub
@@ -730,14 +730,14 @@ Namespace Reporting
             '*********************************************************************************
             'set up where the min radius is
 
-            yMinWorld = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(plot.Axis(0).Ref.Minimum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
-            xMinWorld = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(plot.Axis(2).Ref.Minimum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-            yMaxWorld = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(plot.Axis(0).Ref.Maximum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
-            xMaxWorld = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-            yMinPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(yMinWorld, yMinWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
-            yMaxPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(yMaxWorld, yMaxWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
-            xMinPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(xMinWorld, xMinWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-            xMaxPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(xMaxWorld, xMaxWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+            yMinWorld = AxisUtil.AxisScale(plot.Axis(0).Ref.Minimum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+            xMinWorld = AxisUtil.AxisScale(plot.Axis(2).Ref.Minimum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+            yMaxWorld = AxisUtil.AxisScale(plot.Axis(0).Ref.Maximum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+            xMaxWorld = AxisUtil.AxisScale(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+            yMinPixel = PlotMath.WorldToPixel(yMinWorld, yMinWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+            yMaxPixel = PlotMath.WorldToPixel(yMaxWorld, yMaxWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+            xMinPixel = PlotMath.WorldToPixel(xMinWorld, xMinWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+            xMaxPixel = PlotMath.WorldToPixel(xMaxWorld, xMaxWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
 
             unusedZero1 = 0
 
@@ -994,7 +994,7 @@ Namespace Reporting
                 Next
                 ' The distinct-value outputs fill from index 1; the 1.0 weights make each point
                 ' count once.
-                ProgressReporter.c7fff3a7a48ff649b751e9c3f159cb357(pointCount, angles, weights, distinctCount, distinctValues, distinctCounts, freqTotal)
+                ProgressReporter.TabulateWithTotal(pointCount, angles, weights, distinctCount, distinctValues, distinctCounts, freqTotal)
 
                 ' maxCount is the tallest stack over all groups and sets the spacing, as
                 ' maxBinCount does for bins.
@@ -1019,7 +1019,7 @@ Namespace Reporting
                         Next
                         ReDim Preserve groupAngles(groupSize)
                         ReDim Preserve weights(groupSize)
-                        ProgressReporter.c7fff3a7a48ff649b751e9c3f159cb357(groupSize, groupAngles, weights, groupDistinct, groupValues, groupCounts, groupTotal)
+                        ProgressReporter.TabulateWithTotal(groupSize, groupAngles, weights, groupDistinct, groupValues, groupCounts, groupTotal)
                         groupMax = CInt(groupCounts.Max())
 
                         For valueIndex = 1 To distinctCount
@@ -1102,8 +1102,8 @@ Namespace Reporting
                     originY = 50.0F
                     ' The rose centre is world point 50,50, mapped to pixels through the X and Y
                     ' axis lines.
-                    pixelX = PlotMath.c674af25bfeedcbf76318740d51e0420e(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-                    pixelY = PlotMath.c674af25bfeedcbf76318740d51e0420e(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+                    pixelX = PlotMath.WorldToPixel(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+                    pixelY = PlotMath.WorldToPixel(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
 
                     'offset of the point from the origin
                     barResult = ComputeBarPoint(offsetX, offsetY, CSng(yValue), symbolRadius, stackOffset, startAngle, endAngle, plot.Direction, plot.ReferenceAngle)
@@ -1120,7 +1120,7 @@ Namespace Reporting
 
                     If drawItem = 1 Then
                         ' The symbol is drawn at the unrounded position.
-                        If plot.Symbols.ShowSymbols = 1 Then PlotShapeDrawer.cd8d3f2b71349b0f2ecbb11e9e9d1abc4(PlotShapeDrawer.ca120e72210e0001279fb78c6336caa78(group, plot.Symbols), pixelX, pixelY, gr)
+                        If plot.Symbols.ShowSymbols = 1 Then PlotShapeDrawer.DrawSymbolAt(PlotShapeDrawer.GroupSymbol(group, plot.Symbols), pixelX, pixelY, gr)
                     End If
                 End If
 
@@ -1181,14 +1181,14 @@ Namespace Reporting
             'zero out the group statistics
             For group = 0 To numGroups
                 With stats(group)
-                    .c88928f915d7583e2649a99221c58e728 = 0
-                    .c0b4c7760eb05eca1e993266b94bfd2a7 = 0.0
-                    .ce60de715f52663d353aa66b10f9c454b = 0.0
-                    .c97e63d04db660cd7548646d9156af8f2 = 0.0
-                    .c1263361946712404c34b25c2f34b2a8e = 0.0
-                    .ca131b048553aca538036f347c256dc43 = 0.0
-                    .ce29c33727abdf9eeddf1bfabdb7af7ae = 0.0
-                    .cb6f75f4ee5da7ea84234feaf39754242 = 0.0
+                    .N = 0
+                    .TotalX = 0.0
+                    .TotalY = 0.0
+                    .TotalXY = 0.0
+                    .TotalXX = 0.0
+                    .TotalYY = 0.0
+                    .UnusedTotal1 = 0.0
+                    .UnusedTotal2 = 0.0
                 End With
             Next
 
@@ -1201,7 +1201,7 @@ Namespace Reporting
             sortY = False
             unusedFlag = False
 
-            counter.c142bc75dc975d24f21cbc2d3bf3732ff = 0
+            counter.Count = 0
 
             If sortX Then
                 ReDim sortedX(numPoints)
@@ -1219,29 +1219,29 @@ Namespace Reporting
                     If worker.CancellationPending Then Exit Sub
                 End If
                 With points(rowIndex)
-                    xValue = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(.X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-                    yValue = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(.Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+                    xValue = AxisUtil.AxisScale(.X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+                    yValue = AxisUtil.AxisScale(.Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
                     group = Math.Abs(.Group)
                 End With
                 If group = 0 Then group = 1
 
                 If xValue <> -1.7E+308 And yValue <> -1.7E+308 Then
-                    counter.c142bc75dc975d24f21cbc2d3bf3732ff += 1
+                    counter.Count += 1
                     If sortX Then
-                        sortedX(counter.c142bc75dc975d24f21cbc2d3bf3732ff) = xValue
-                        sortedXRows(counter.c142bc75dc975d24f21cbc2d3bf3732ff) = rowIndex
+                        sortedX(counter.Count) = xValue
+                        sortedXRows(counter.Count) = rowIndex
                     End If
                     If sortY Then
-                        sortedY(counter.c142bc75dc975d24f21cbc2d3bf3732ff) = yValue
-                        sortedYRows(counter.c142bc75dc975d24f21cbc2d3bf3732ff) = rowIndex
+                        sortedY(counter.Count) = yValue
+                        sortedYRows(counter.Count) = rowIndex
                     End If
                     With stats(group)
-                        .c88928f915d7583e2649a99221c58e728 += 1
-                        .c0b4c7760eb05eca1e993266b94bfd2a7 += xValue
-                        .ce60de715f52663d353aa66b10f9c454b += yValue
-                        .c97e63d04db660cd7548646d9156af8f2 += xValue * yValue
-                        .c1263361946712404c34b25c2f34b2a8e += xValue * xValue
-                        .ca131b048553aca538036f347c256dc43 += yValue * yValue
+                        .N += 1
+                        .TotalX += xValue
+                        .TotalY += yValue
+                        .TotalXY += xValue * yValue
+                        .TotalXX += xValue * xValue
+                        .TotalYY += yValue * yValue
                     End With
 
                     'sum the direction vectors, average them later
@@ -1258,7 +1258,7 @@ Namespace Reporting
 
                 If counts(groupIndex) > 0 Then
                     ' The helper receives the mean sine and the mean cosine, in that order.
-                    meanAngles(groupIndex) = MathHelper.c97f5df9924da1741bd00260a24960f6d(sinSums(groupIndex) / counts(groupIndex), cosSums(groupIndex) / counts(groupIndex))
+                    meanAngles(groupIndex) = MathHelper.ArcTangent2(sinSums(groupIndex) / counts(groupIndex), cosSums(groupIndex) / counts(groupIndex))
                     ' The helper's result is taken as radians and scaled to degrees.
                     meanAngles(groupIndex) = (360.0 * meanAngles(groupIndex)) / 6.28318530717958
                 Else
@@ -1273,15 +1273,15 @@ Namespace Reporting
                 Exit Sub
             End If
 
-            yMinWorld = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(plot.Axis(0).Ref.Minimum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
-            xMinWorld = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(plot.Axis(2).Ref.Minimum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-            yMaxWorld = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(plot.Axis(0).Ref.Maximum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
-            xMaxWorld = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+            yMinWorld = AxisUtil.AxisScale(plot.Axis(0).Ref.Minimum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+            xMinWorld = AxisUtil.AxisScale(plot.Axis(2).Ref.Minimum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+            yMaxWorld = AxisUtil.AxisScale(plot.Axis(0).Ref.Maximum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+            xMaxWorld = AxisUtil.AxisScale(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
 
-            yMinPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(yMinWorld, yMinWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
-            yMaxPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(yMaxWorld, yMaxWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
-            xMinPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(xMinWorld, xMinWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-            xMaxPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(xMaxWorld, xMaxWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+            yMinPixel = PlotMath.WorldToPixel(yMinWorld, yMinWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+            yMaxPixel = PlotMath.WorldToPixel(yMaxWorld, yMaxWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+            xMinPixel = PlotMath.WorldToPixel(xMinWorld, xMinWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+            xMaxPixel = PlotMath.WorldToPixel(xMaxWorld, xMaxWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
 
             If worker.CancellationPending Then
                 Exit Sub
@@ -1328,15 +1328,15 @@ Namespace Reporting
                         'the rose origin is at 50,50 in world coordinates
                         originX = 50.0F
                         originY = 50.0F
-                        pixelX = PlotMath.c674af25bfeedcbf76318740d51e0420e(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-                        pixelY = PlotMath.c674af25bfeedcbf76318740d51e0420e(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+                        pixelX = PlotMath.WorldToPixel(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+                        pixelY = PlotMath.WorldToPixel(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
 
                         barResult = ComputeBarPoint(offsetX, offsetY, CSng(meanAngles(groupIndex)), symbolRadius, stackOffset, startAngle, endAngle, plot.Direction, plot.ReferenceAngle)
 
                         pixelX += offsetX
                         pixelY += offsetY
 
-                        If plot.ShowMeanSymbols = 1 Then PlotShapeDrawer.cd8d3f2b71349b0f2ecbb11e9e9d1abc4(PlotShapeDrawer.ca120e72210e0001279fb78c6336caa78(group, plot.MeanSymbols), pixelX, pixelY, gr)
+                        If plot.ShowMeanSymbols = 1 Then PlotShapeDrawer.DrawSymbolAt(PlotShapeDrawer.GroupSymbol(group, plot.MeanSymbols), pixelX, pixelY, gr)
                     End If
                 Next
             End If
@@ -1361,8 +1361,8 @@ Namespace Reporting
                         originX = 50.0F
                         originY = 50.0F
 
-                        centerX = PlotMath.c674af25bfeedcbf76318740d51e0420e(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-                        centerY = PlotMath.c674af25bfeedcbf76318740d51e0420e(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+                        centerX = PlotMath.WorldToPixel(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+                        centerY = PlotMath.WorldToPixel(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
 
                         ' With histogram petals the line starts on the base ring, so it does not
                         ' cross the empty centre.
@@ -1383,7 +1383,7 @@ Namespace Reporting
                         lineEndY = centerY + offsetY
 
                         ' Line style comes from the group's entry in MeanLines.
-                        If plot.ShowMeanLines = 1 Then DrawMeanLine(plot, PlotShapeDrawer.cb9e4659f842d196ab9e516be0e10559c(group, plot.MeanLines.Line), lineStartX, lineStartY, lineEndX, lineEndY, gr)
+                        If plot.ShowMeanLines = 1 Then DrawMeanLine(plot, PlotShapeDrawer.GroupLine(group, plot.MeanLines.Line), lineStartX, lineStartY, lineEndX, lineEndY, gr)
                     End If
                 Next
 
@@ -1448,7 +1448,7 @@ Namespace Reporting
 
             unusedFlag = False
 
-            counter.c142bc75dc975d24f21cbc2d3bf3732ff = 0
+            counter.Count = 0
 
             If sortX Then
                 ReDim sortedX(numPoints)
@@ -1470,32 +1470,32 @@ Namespace Reporting
                 End If
 
                 With points(rowIndex)
-                    xValue = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(.X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-                    yValue = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(.Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+                    xValue = AxisUtil.AxisScale(.X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+                    yValue = AxisUtil.AxisScale(.Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
                     group = Math.Abs(.Group)
                 End With
                 If group = 0 Then group = 1
 
                 If xValue <> -1.7E+308 And yValue <> -1.7E+308 Then
-                    counter.c142bc75dc975d24f21cbc2d3bf3732ff = counter.c142bc75dc975d24f21cbc2d3bf3732ff + 1
+                    counter.Count = counter.Count + 1
 
                     If sortX Then
-                        sortedX(counter.c142bc75dc975d24f21cbc2d3bf3732ff) = xValue
-                        sortedXRows(counter.c142bc75dc975d24f21cbc2d3bf3732ff) = rowIndex
+                        sortedX(counter.Count) = xValue
+                        sortedXRows(counter.Count) = rowIndex
                     End If
 
                     If sortY Then
-                        sortedY(counter.c142bc75dc975d24f21cbc2d3bf3732ff) = yValue
-                        sortedYRows(counter.c142bc75dc975d24f21cbc2d3bf3732ff) = rowIndex
+                        sortedY(counter.Count) = yValue
+                        sortedYRows(counter.Count) = rowIndex
                     End If
 
                     With stats(group)
-                        .c88928f915d7583e2649a99221c58e728 = .c88928f915d7583e2649a99221c58e728 + 1
-                        .c0b4c7760eb05eca1e993266b94bfd2a7 = .c0b4c7760eb05eca1e993266b94bfd2a7 + xValue
-                        .ce60de715f52663d353aa66b10f9c454b = .ce60de715f52663d353aa66b10f9c454b + yValue
-                        .c97e63d04db660cd7548646d9156af8f2 = .c97e63d04db660cd7548646d9156af8f2 + (xValue * yValue)
-                        .c1263361946712404c34b25c2f34b2a8e = .c1263361946712404c34b25c2f34b2a8e + (xValue * xValue)
-                        .ca131b048553aca538036f347c256dc43 = .ca131b048553aca538036f347c256dc43 + (yValue * yValue)
+                        .N = .N + 1
+                        .TotalX = .TotalX + xValue
+                        .TotalY = .TotalY + yValue
+                        .TotalXY = .TotalXY + (xValue * yValue)
+                        .TotalXX = .TotalXX + (xValue * xValue)
+                        .TotalYY = .TotalYY + (yValue * yValue)
                     End With
                 End If
             Next
@@ -1504,14 +1504,14 @@ Namespace Reporting
                 Exit Sub
             End If
 
-            yMinWorld = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(plot.Axis(0).Ref.Minimum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
-            xMinWorld = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(plot.Axis(2).Ref.Minimum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-            yMaxWorld = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(plot.Axis(0).Ref.Maximum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
-            xMaxWorld = AxisUtil.ca22ef457126bb1e85a2b626ccdc68c01(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-            yMinPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(yMinWorld, yMinWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
-            yMaxPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(yMaxWorld, yMaxWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
-            xMinPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(xMinWorld, xMinWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-            xMaxPixel = PlotMath.c674af25bfeedcbf76318740d51e0420e(xMaxWorld, xMaxWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+            yMinWorld = AxisUtil.AxisScale(plot.Axis(0).Ref.Minimum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+            xMinWorld = AxisUtil.AxisScale(plot.Axis(2).Ref.Minimum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+            yMaxWorld = AxisUtil.AxisScale(plot.Axis(0).Ref.Maximum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+            xMaxWorld = AxisUtil.AxisScale(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+            yMinPixel = PlotMath.WorldToPixel(yMinWorld, yMinWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+            yMaxPixel = PlotMath.WorldToPixel(yMaxWorld, yMaxWorld, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+            xMinPixel = PlotMath.WorldToPixel(xMinWorld, xMinWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+            xMaxPixel = PlotMath.WorldToPixel(xMaxWorld, xMaxWorld, plot.Axis(2).Intercept, plot.Axis(2).Slope)
             unusedZero1 = 0
 
             If worker.CancellationPending Then
@@ -1708,8 +1708,8 @@ Namespace Reporting
             originX = 50.0F
             originY = 50.0F
 
-            centerX = PlotMath.c674af25bfeedcbf76318740d51e0420e(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-            centerY = PlotMath.c674af25bfeedcbf76318740d51e0420e(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+            centerX = PlotMath.WorldToPixel(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+            centerY = PlotMath.WorldToPixel(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
 
             '*********************************************************************************
             'draw the rose here
@@ -1948,7 +1948,7 @@ Namespace Reporting
             Dim brushMode As Integer = 1
 
             If plot.ShowInteriorObjectsFills Then
-                fillFormat = PlotShapeDrawer.c79ee8f68a9fdc8e6c0b8b6291b5af427(group, plot.InteriorObjectsFills)
+                fillFormat = PlotShapeDrawer.GroupFill(group, plot.InteriorObjectsFills)
                 fillFormat.Fill.IsColorBar = False
             End If
 
@@ -1960,14 +1960,14 @@ Namespace Reporting
             Dim pen As System.Drawing.Pen
 
             If plot.ShowInteriorObjectsBorders Then
-                border = PlotShapeDrawer.cb9e4659f842d196ab9e516be0e10559c(group, plot.InteriorObjectsBorders.Line)
+                border = PlotShapeDrawer.GroupLine(group, plot.InteriorObjectsBorders.Line)
                 ' Group-sourced borders take their colour from the fill: group 0 for a single-base
                 ' fill, otherwise the group's own fill when the group number is within the
                 ' settings limit.
                 If plot.InteriorObjectsBorders.Line.FormatSource = FENBEFEN.Enums._ObjectFormatSource.Group Then
                     If plot.InteriorObjectsFills.FormatSource = FENBEFEN.Enums._ObjectFormatSource.SingleBase Then
                         border.Fill = DirectCast(plot.InteriorObjectsFills.Group(0).Fill.Clone(), ScatterPlots.FillStructure)
-                    ElseIf group <= ReportSettings.cc53caf646c9bb3b6f555269dc7d8cf3c Then
+                    ElseIf group <= ReportSettings.LegendGroupLimit Then
                         border.Fill = DirectCast(plot.InteriorObjectsFills.Group(group).Fill.Clone(), ScatterPlots.FillStructure)
                     End If
                 End If
@@ -1990,7 +1990,7 @@ Namespace Reporting
 
             ' The pie diameter works out to setting * 1.1 * 0.012 * 30 * 2 * radius, i.e. 0.792 *
             ' setting * radius.
-            halfSize = ReportSettings.c7b54bb0f409470abe26def15cdc43177 * sizeFactor
+            halfSize = ReportSettings.PieSizeFactor * sizeFactor
             wedgeRadius = radius
             halfSize = halfSize * wedgeRadius * lineScale
             shadowSize = shadowSize * wedgeRadius * lineScale
@@ -2010,7 +2010,7 @@ Namespace Reporting
                 fillFormat.Fill.Bounds.Width = pieSize
                 fillFormat.Fill.Bounds.X = pieLeft
                 fillFormat.Fill.Bounds.Y = pieTop
-                PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.c0b095c79c62b24a28ca5ac542f3f2b7a(fillFormat.Transparency), 1, fillFormat.Fill, brush)
+                PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(fillFormat.Transparency), 1, fillFormat.Fill, brush)
 
                 gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
 
@@ -2049,11 +2049,11 @@ Namespace Reporting
                     border.Fill.Bounds.Y = pieTop
                 End If
 
-                PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.c0b095c79c62b24a28ca5ac542f3f2b7a(border.Transparency), 1, border.Fill, brush)
+                PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(border.Transparency), 1, border.Fill, brush)
                 ' The pen is built from the border brush, so the gradient bounds set above also
                 ' apply to the outline.
                 pen = New System.Drawing.Pen(brush, border.Style.Width)
-                PlotWriter2.cf34e0ef2a26ead3ec2a22125dd26da3b(border.Style.Pattern.PatternChoice, pen)
+                PlotWriter2.SetDashPattern(border.Style.Pattern.PatternChoice, pen)
                 Using pen
                     gr.DrawPie(pen, pieLeft, pieTop, pieSize, pieSize, startAngle, sweepAngle)
                 End Using
@@ -2075,12 +2075,12 @@ Namespace Reporting
             Dim brushMode As Integer = 1
 
             If plot.ShowInteriorObjectsFills Then
-                fillFormat = PlotShapeDrawer.c79ee8f68a9fdc8e6c0b8b6291b5af427(group, plot.InteriorObjectsFills)
+                fillFormat = PlotShapeDrawer.GroupFill(group, plot.InteriorObjectsFills)
                 fillFormat.Fill.IsColorBar = False
             End If
 
             If plot.ShowInteriorObjectsBorders Then
-                border = PlotShapeDrawer.cb9e4659f842d196ab9e516be0e10559c(group, plot.InteriorObjectsBorders.Line)
+                border = PlotShapeDrawer.GroupLine(group, plot.InteriorObjectsBorders.Line)
                 border.Fill.IsColorBar = False
             End If
 
@@ -2101,7 +2101,7 @@ Namespace Reporting
                 End If
             End If
 
-            halfSize = ReportSettings.c7b54bb0f409470abe26def15cdc43177 * sizeFactor
+            halfSize = ReportSettings.PieSizeFactor * sizeFactor
             ' The gradient square is sized from bar plus base, so it covers the whole polygon.
             totalRadius = radius + baseRadius
             halfSize = halfSize * totalRadius * lineScale
@@ -2128,11 +2128,11 @@ Namespace Reporting
                 fillFormat.Fill.Bounds.X = pieLeft
                 fillFormat.Fill.Bounds.Y = pieTop
 
-                PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.c0b095c79c62b24a28ca5ac542f3f2b7a(fillFormat.Transparency), 1, fillFormat.Fill, brush)
+                PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(fillFormat.Transparency), 1, fillFormat.Fill, brush)
 
                 gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
 
-                cf6967735e368699cbe7eddb67a8d018b(startAngle, sweepAngle, radius, baseRadius, centerX, centerY, fillPoints)
+                ComputeBinOutline(startAngle, sweepAngle, radius, baseRadius, centerX, centerY, fillPoints)
 
                 gr.FillPolygon(brush, fillPoints)
                 brush.Dispose()
@@ -2167,11 +2167,11 @@ Namespace Reporting
                     border.Fill.Bounds.Y = pieTop
                 End If
 
-                PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.c0b095c79c62b24a28ca5ac542f3f2b7a(border.Transparency), 1, border.Fill, brush)
+                PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(border.Transparency), 1, border.Fill, brush)
                 pen = New System.Drawing.Pen(brush, border.Style.Width)
-                PlotWriter2.cf34e0ef2a26ead3ec2a22125dd26da3b(border.Style.Pattern.PatternChoice, pen)
+                PlotWriter2.SetDashPattern(border.Style.Pattern.PatternChoice, pen)
                 Using pen
-                    cf6967735e368699cbe7eddb67a8d018b(startAngle, sweepAngle, radius, baseRadius, centerX, centerY, borderPoints)
+                    ComputeBinOutline(startAngle, sweepAngle, radius, baseRadius, centerX, centerY, borderPoints)
                     gr.DrawPolygon(pen, borderPoints)
                 End Using
             End If
@@ -2185,7 +2185,7 @@ Namespace Reporting
         ''' sweepAngle, then the inner arc at baseRadius back (a base of 0 closes on the centre), in
         ''' steps of at most one degree.
         ''' </summary>
-        Public Sub cf6967735e368699cbe7eddb67a8d018b(ByVal startAngle As Single, ByVal sweepAngle As Single, ByVal radius As Single, ByVal baseRadius As Single, ByVal centerX As Single, ByVal centerY As Single, ByRef points() As System.Drawing.PointF)
+        Public Sub ComputeBinOutline(ByVal startAngle As Single, ByVal sweepAngle As Single, ByVal radius As Single, ByVal baseRadius As Single, ByVal centerX As Single, ByVal centerY As Single, ByRef points() As System.Drawing.PointF)
             Dim steps As Integer = Math.Max(1, CInt(Math.Ceiling(Math.Abs(sweepAngle))))
             Dim angle, x, y As Single
             ReDim points(2 * steps + 1)
@@ -2280,7 +2280,7 @@ Namespace Reporting
                 End If
             End If
 
-            halfSize = ReportSettings.c7b54bb0f409470abe26def15cdc43177 * sizeFactor
+            halfSize = ReportSettings.PieSizeFactor * sizeFactor
             fillRadius = radius
             halfSize = halfSize * fillRadius * lineScale
             shadowSize = shadowSize * fillRadius * lineScale
@@ -2305,7 +2305,7 @@ Namespace Reporting
 
                 ' This passes the fixed value 255 where the other fills pass the converted
                 ' transparency.
-                PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(255, 1, fill, brush)
+                PlotWriter2.SetFillBrush(255, 1, fill, brush)
                 gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
                 gr.FillPie(brush, pieLeft, pieTop, pieSize, pieSize, startAngle, sweepAngle)
             End If
@@ -2355,12 +2355,12 @@ Namespace Reporting
             fill.Bounds.X = left - (lineWidth / 2.0)
             fill.Bounds.Y = top - (lineWidth / 2.0)
 
-            PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.c0b095c79c62b24a28ca5ac542f3f2b7a(plot.ReferenceCircle.Group(0).Transparency), 1, fill, brush)
+            PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(plot.ReferenceCircle.Group(0).Transparency), 1, fill, brush)
             gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
 
             bounds = New System.Drawing.RectangleF(left, top, diameter, diameter)
             pen = New System.Drawing.Pen(brush, lineWidth)
-            PlotWriter2.cf34e0ef2a26ead3ec2a22125dd26da3b(plot.ReferenceCircle.Group(0).Style.Pattern.PatternChoice, pen)
+            PlotWriter2.SetDashPattern(plot.ReferenceCircle.Group(0).Style.Pattern.PatternChoice, pen)
             gr.DrawEllipse(pen, bounds)
             brush.Dispose()
             pen.Dispose()
@@ -2414,12 +2414,12 @@ Namespace Reporting
                     fill.Bounds.X = left - (lineWidth / 2.0)
                     fill.Bounds.Y = top - (lineWidth / 2.0)
 
-                    PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.c0b095c79c62b24a28ca5ac542f3f2b7a(plot.MagnitudeCircles.Group(0).Transparency), 1, fill, brush)
+                    PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(plot.MagnitudeCircles.Group(0).Transparency), 1, fill, brush)
                     gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
 
                     bounds = New System.Drawing.RectangleF(left, top, diameter, diameter)
                     pen = New System.Drawing.Pen(brush, lineWidth)
-                    PlotWriter2.cf34e0ef2a26ead3ec2a22125dd26da3b(plot.MagnitudeCircles.Group(0).Style.Pattern.PatternChoice, pen)
+                    PlotWriter2.SetDashPattern(plot.MagnitudeCircles.Group(0).Style.Pattern.PatternChoice, pen)
                     gr.DrawEllipse(pen, bounds)
                     brush.Dispose()
                     pen.Dispose()
@@ -2487,14 +2487,14 @@ Namespace Reporting
                 ' startX and startY are passed ByRef and may be moved out to the base ring.
                 ComputeRadialLinePoints(plot, angle, radius, startX, startY, endX, endY)
 
-                PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.c0b095c79c62b24a28ca5ac542f3f2b7a(plot.RadialAxesLine.Group(0).Transparency), 1, fill, brush)
+                PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(plot.RadialAxesLine.Group(0).Transparency), 1, fill, brush)
                 gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
 
                 bounds = New System.Drawing.RectangleF(left, top, diameter, diameter)
                 pen = New System.Drawing.Pen(brush, lineWidth)
-                PlotWriter2.cf34e0ef2a26ead3ec2a22125dd26da3b(plot.RadialAxesLine.Group(0).Style.Pattern.PatternChoice, pen)
-                PlotWriter2.c4e13d6decdcfbc2f39f42c0bdf866dbf(0, plot.RadialAxesLine.Group(0).Style.BeginArrow, pen)
-                PlotWriter2.c4e13d6decdcfbc2f39f42c0bdf866dbf(1, plot.RadialAxesLine.Group(0).Style.EndArrow, pen)
+                PlotWriter2.SetDashPattern(plot.RadialAxesLine.Group(0).Style.Pattern.PatternChoice, pen)
+                PlotWriter2.SetLineCap(0, plot.RadialAxesLine.Group(0).Style.BeginArrow, pen)
+                PlotWriter2.SetLineCap(1, plot.RadialAxesLine.Group(0).Style.EndArrow, pen)
                 gr.DrawLine(pen, startX, startY, endX, endY)
                 brush.Dispose()
                 pen.Dispose()
@@ -2580,7 +2580,7 @@ Namespace Reporting
                 ComputeTickPoints(plot, angle, radius, centerX, centerY, innerOffset, innerX, innerY)
                 ComputeTickPoints(plot, angle, radius, centerX, centerY, outerOffset, outerX, outerY)
 
-                PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.c0b095c79c62b24a28ca5ac542f3f2b7a(plot.ReferenceCircleMajorTickmarkFormat.Transparency), 1, fill, brush)
+                PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(plot.ReferenceCircleMajorTickmarkFormat.Transparency), 1, fill, brush)
                 gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
 
                 bounds = New System.Drawing.RectangleF(left, top, diameter, diameter)
@@ -2667,7 +2667,7 @@ Namespace Reporting
                     ComputeTickPoints(plot, angle, radius, centerX, centerY, innerOffset, innerX, innerY)
                     ComputeTickPoints(plot, angle, radius, centerX, centerY, outerOffset, outerX, outerY)
 
-                    PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.c0b095c79c62b24a28ca5ac542f3f2b7a(plot.ReferenceCircleMinorTickmarkFormat.Transparency), 1, fill, brush)
+                    PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(plot.ReferenceCircleMinorTickmarkFormat.Transparency), 1, fill, brush)
                     gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
 
                     bounds = New System.Drawing.RectangleF(left, top, diameter, diameter)
@@ -2833,14 +2833,14 @@ Namespace Reporting
 
                 ComputeRadialLinePoints(plot, labelAngle, radius, startX, startY, endX, endY)
 
-                PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.c0b095c79c62b24a28ca5ac542f3f2b7a(plot.MagnitudeLine.Group(0).Transparency), 1, fill, brush)
+                PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(plot.MagnitudeLine.Group(0).Transparency), 1, fill, brush)
                 gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
 
                 bounds = New System.Drawing.RectangleF(left, top, diameter, diameter)
                 pen = New System.Drawing.Pen(brush, lineWidth)
-                PlotWriter2.cf34e0ef2a26ead3ec2a22125dd26da3b(plot.MagnitudeLine.Group(0).Style.Pattern.PatternChoice, pen)
-                PlotWriter2.c4e13d6decdcfbc2f39f42c0bdf866dbf(0, plot.MagnitudeLine.Group(0).Style.BeginArrow, pen)
-                PlotWriter2.c4e13d6decdcfbc2f39f42c0bdf866dbf(1, plot.MagnitudeLine.Group(0).Style.EndArrow, pen)
+                PlotWriter2.SetDashPattern(plot.MagnitudeLine.Group(0).Style.Pattern.PatternChoice, pen)
+                PlotWriter2.SetLineCap(0, plot.MagnitudeLine.Group(0).Style.BeginArrow, pen)
+                PlotWriter2.SetLineCap(1, plot.MagnitudeLine.Group(0).Style.EndArrow, pen)
                 gr.DrawLine(pen, startX, startY, endX, endY)
                 brush.Dispose()
                 pen.Dispose()
@@ -2874,7 +2874,7 @@ Namespace Reporting
             ' Automatic decimals need a real range; a single value or none gets 0 decimals.
             If plot.MagnitudeLabelFormat.DecimalsAuto Then
                 If largest > smallest Then
-                    PlotShapeDrawer.cf562247a5c0b8281a9ac0a9b19a7eb3d(smallest, largest, plot.MagnitudeLabelFormat)
+                    PlotShapeDrawer.SetAutoDecimals(smallest, largest, plot.MagnitudeLabelFormat)
                 Else
                     plot.MagnitudeLabelFormat.NumDecimals = 0
                 End If
@@ -2884,7 +2884,7 @@ Namespace Reporting
 
             ' This is called after NumDecimals is settled and before OutNumberFormatString is read
             ' below.
-            plot.MagnitudeLabelFormat.c71ab737ba43c27871cb9ee614cf112b0()
+            plot.MagnitudeLabelFormat.UpdateFormatString()
             For circle = firstCircle To plot.NumMagnitudeCircles
 
                 If plot.MagnitudeType = 1 Then
@@ -2893,7 +2893,7 @@ Namespace Reporting
                     labelText.Text = Format(maxValue * circle / plot.NumMagnitudeCircles, plot.MagnitudeLabelFormat.OutNumberFormatString)
                 End If
 
-                PlotMath.c6f9c6cfcb788dfd7bccc8c66698940dc(labelText, textWidth, textHeight, gr)
+                PlotMath.GetTextSize(labelText, textWidth, textHeight, gr)
 
                 Select Case plot.InteriorObjects
                     Case 2
@@ -2912,7 +2912,7 @@ Namespace Reporting
 
                 ComputeLabelPosition(labelAngle, radius, centerX, centerY, textWidth, textHeight, plot.MagnitudeLabelShiftHorizontal, plot.MagnitudeLabelShiftVertical, labelX, labelY)
 
-                AxisUtil.c8be345ae97a9b7c4f7e8911c73ab89bf(labelText, textWidth, textHeight, CInt(labelX), CInt(labelY), 1, gr)
+                AxisUtil.WriteTextLine(labelText, textWidth, textHeight, CInt(labelX), CInt(labelY), 1, gr)
             Next
         End Sub
 
@@ -2984,14 +2984,14 @@ Namespace Reporting
                 Case Else
                     If plot.ReferenceCircleLabelFormat.DecimalsAuto Then
                         If largest > smallest Then
-                            PlotShapeDrawer.cf562247a5c0b8281a9ac0a9b19a7eb3d(smallest, largest, plot.ReferenceCircleLabelFormat)
+                            PlotShapeDrawer.SetAutoDecimals(smallest, largest, plot.ReferenceCircleLabelFormat)
                         Else
                             plot.ReferenceCircleLabelFormat.NumDecimals = 0
                         End If
                     Else
                         plot.ReferenceCircleLabelFormat.NumDecimals = plot.ReferenceCircleLabelFormat.NumCustomDecimals
                     End If
-                    plot.ReferenceCircleLabelFormat.c71ab737ba43c27871cb9ee614cf112b0()
+                    plot.ReferenceCircleLabelFormat.UpdateFormatString()
 
             End Select
 
@@ -3030,7 +3030,7 @@ Namespace Reporting
                 labelText.VertAlign(0) = 0
 
                 'measure the string to find how far out along the radius it goes
-                PlotMath.c6f9c6cfcb788dfd7bccc8c66698940dc(labelText, textWidth, textHeight, gr)
+                PlotMath.GetTextSize(labelText, textWidth, textHeight, gr)
 
                 Select Case plot.Direction
                     Case 0
@@ -3052,7 +3052,7 @@ Namespace Reporting
                 ' value written there.
                 ComputeLabelPosition(tickAngle + plot.ReferenceAngle, radius, centerX, centerY, textWidth, textHeight, 0, 0, labelX, labelY)
 
-                AxisUtil.c8be345ae97a9b7c4f7e8911c73ab89bf(labelText, textWidth, textHeight, CInt(labelX), CInt(labelY), 1, gr)
+                AxisUtil.WriteTextLine(labelText, textWidth, textHeight, CInt(labelX), CInt(labelY), 1, gr)
             Next
 
         End Sub
@@ -3297,15 +3297,15 @@ Namespace Reporting
             fill.Bounds.Width = diameter + lineWidth
             fill.Bounds.X = left - (lineWidth / 2.0)
             fill.Bounds.Y = top - (lineWidth / 2.0)
-            PlotWriter2.c574113205df24dd7779dc2a5fdda61e1(AxisUtil.c0b095c79c62b24a28ca5ac542f3f2b7a(line.Transparency), 1, fill, brush)
+            PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(line.Transparency), 1, fill, brush)
             gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
             bounds = New System.Drawing.RectangleF(left, top, diameter, diameter)
 
             pen = New System.Drawing.Pen(brush, lineWidth)
-            PlotWriter2.cf34e0ef2a26ead3ec2a22125dd26da3b(line.Style.Pattern.PatternChoice, pen)
+            PlotWriter2.SetDashPattern(line.Style.Pattern.PatternChoice, pen)
 
-            PlotWriter2.c4e13d6decdcfbc2f39f42c0bdf866dbf(0, line.Style.BeginArrow, pen)
-            PlotWriter2.c4e13d6decdcfbc2f39f42c0bdf866dbf(1, line.Style.EndArrow, pen)
+            PlotWriter2.SetLineCap(0, line.Style.BeginArrow, pen)
+            PlotWriter2.SetLineCap(1, line.Style.EndArrow, pen)
             gr.DrawLine(pen, startX, startY, endX, endY)
             brush.Dispose()
             pen.Dispose()
@@ -3590,8 +3590,8 @@ Namespace Reporting
             Dim originY As Single = 50.0F
 
             'the origin is always at 50,50 in world coordinates
-            centerX = PlotMath.c674af25bfeedcbf76318740d51e0420e(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-            centerY = PlotMath.c674af25bfeedcbf76318740d51e0420e(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+            centerX = PlotMath.WorldToPixel(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+            centerY = PlotMath.WorldToPixel(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
 
             DrawReferenceCircle(plot, centerX, centerY, gr)
 
@@ -3604,8 +3604,8 @@ Namespace Reporting
             Dim originY As Single = 50.0F
 
             'the origin is always at 50,50 in world coordinates
-            centerX = PlotMath.c674af25bfeedcbf76318740d51e0420e(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-            centerY = PlotMath.c674af25bfeedcbf76318740d51e0420e(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+            centerX = PlotMath.WorldToPixel(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+            centerY = PlotMath.WorldToPixel(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
 
             DrawMagnitudeCircles(plot, centerX, centerY, gr)
 
@@ -3618,8 +3618,8 @@ Namespace Reporting
             Dim originY As Single = 50.0F
 
             'the origin is always at 50,50 in world coordinates
-            centerX = PlotMath.c674af25bfeedcbf76318740d51e0420e(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-            centerY = PlotMath.c674af25bfeedcbf76318740d51e0420e(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+            centerX = PlotMath.WorldToPixel(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+            centerY = PlotMath.WorldToPixel(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
 
             DrawRadialAxes(plot, centerX, centerY, gr)
         End Sub
@@ -3631,8 +3631,8 @@ Namespace Reporting
             Dim originY As Single = 50.0F
 
             'the origin is always at 50,50 in world coordinates
-            centerX = PlotMath.c674af25bfeedcbf76318740d51e0420e(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-            centerY = PlotMath.c674af25bfeedcbf76318740d51e0420e(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+            centerX = PlotMath.WorldToPixel(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+            centerY = PlotMath.WorldToPixel(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
 
             DrawMajorTickmarks(plot, centerX, centerY, gr)
 
@@ -3645,8 +3645,8 @@ Namespace Reporting
             Dim originY As Single = 50.0F
 
             'the origin is always at 50,50 in world coordinates
-            centerX = PlotMath.c674af25bfeedcbf76318740d51e0420e(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-            centerY = PlotMath.c674af25bfeedcbf76318740d51e0420e(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+            centerX = PlotMath.WorldToPixel(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+            centerY = PlotMath.WorldToPixel(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
 
             ' The minor tick angles divide by the major count, so the minor ticks need at least
             ' one major.
@@ -3661,8 +3661,8 @@ Namespace Reporting
             Dim originY As Single = 50.0F
 
             'the origin is always at 50,50 in world coordinates
-            centerX = PlotMath.c674af25bfeedcbf76318740d51e0420e(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-            centerY = PlotMath.c674af25bfeedcbf76318740d51e0420e(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+            centerX = PlotMath.WorldToPixel(originX, originX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+            centerY = PlotMath.WorldToPixel(originY, originY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
 
             DrawReferenceCircleLabels(plot, centerX, centerY, gr)
 

@@ -130,7 +130,7 @@ Module RowPredictor
 
          ' Yields to the UI every 50 variables so long loops keep the form responsive.
          If i Mod 50 = 0 Then
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
          End If
 
          varI = model.Mat.AX(diagRow, diagCol)
@@ -202,7 +202,7 @@ Module RowPredictor
 
          Next n
       Next i
-      ProgressReporter.DoEvents2()
+      ProgressReporter.DoEvents()
 
       ' Copy XX from Axx
       For i = 1 To model.MC
@@ -218,7 +218,7 @@ Module RowPredictor
       ' of squares when they are read as varN.
       For i = 1 To model.MC
          If i Mod 50 = 0 Then
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
          End If
 
          diagRow = model.IR(i, i)
@@ -270,7 +270,7 @@ Module RowPredictor
          Next n
          model.Mat.Axx(diagRow, diagCol) = 1.0#
       Next i
-      ProgressReporter.DoEvents2()
+      ProgressReporter.DoEvents()
 
    End Sub
    ''' <summary>
@@ -335,7 +335,7 @@ Module RowPredictor
          prevRow = model.A.Row(rowNum - 1)
 
          If rowNum Mod 500 = 0 Then
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             NoteWriter.AppendText(panel.RichTextBox_Notes, StringTable.GetString(570922) & curRow)
          End If
 
@@ -484,7 +484,7 @@ Module RowPredictor
             NoteWriter.AppendText(panel.RichTextBox_Notes, StringTable.GetString(935494) & BSD(1).BT.j)
          End If
          If BSD(1).BT.j Mod 100 = 0 Then
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
          End If
 
          ' Shuffle the row numbers and store the resampled rows in the BSD array.
@@ -503,7 +503,7 @@ Module RowPredictor
 
          If (BSD(1).BT.j Mod 100) = 0 Then
             NoteWriter.AppendText(panel.RichTextBox_Notes, StringTable.GetString(935494) & BSD(1).BT.j)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
          End If
       Next
       model.BT = BSD(1).BT.Clone
@@ -667,7 +667,7 @@ Module RowPredictor
    ''' and no heading rows.
    ''' </summary>
    Public Sub LayoutReportPage(ByRef tableId As Integer, ByRef style As Integer, ByRef he As ReportTypes.HeType, ByRef rulers() As ReportTypes.RulerType, ByRef labels() As String, ByRef model As BootSettings.MRType)
-      ProgressReporter.DoEvents2()
+      ProgressReporter.DoEvents()
       Select Case tableId
          Case 1
             he.TitleRuler = rulers(6).Clone
@@ -676,11 +676,11 @@ Module RowPredictor
             ReportPrinter.ApplyFormatting(he, 1, 1)
             Select Case style
                Case 1
-                  ReportPrinter.WriteTitle2(labels(95), 0, he)
+                  ReportPrinter.WriteSectionTitle(labels(95), 0, he)
                Case 2
-                  ReportPrinter.WriteTitle2(labels(96), 0, he)
+                  ReportPrinter.WriteSectionTitle(labels(96), 0, he)
                Case 3
-                  ReportPrinter.WriteTitle2(labels(103), 0, he)
+                  ReportPrinter.WriteSectionTitle(labels(103), 0, he)
             End Select
             Select Case style
                Case 1, 2, 3, 5
@@ -711,7 +711,7 @@ Module RowPredictor
             ReportPrinter.WriteTitleBlock(he)
             ReportPrinter.ApplyTabStops(rulers(1), he)
             ReportPrinter.ApplyFormatting(he, 1, 1)
-            ReportPrinter.WriteTitle2(labels(13), 0, he)
+            ReportPrinter.WriteSectionTitle(labels(13), 0, he)
             ReportPrinter.ApplyTabStops(rulers(15), he)
             ReportPrinter.WriteRow("", 0, StringTable.GetString(201726), 0, StringTable.GetString(128886), 0, StringTable.GetString(800643), 0, "", 0, StringTable.GetString(800326), 0, "", 0, he)
             ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(340974), 0, StringTable.GetString(1169240), 0, StringTable.GetString(799954), 0, StringTable.GetString(1164498), 0, "", 0, he)
@@ -722,7 +722,7 @@ Module RowPredictor
             ReportPrinter.WriteTitleBlock(he)
             ReportPrinter.ApplyTabStops(rulers(1), he)
             ReportPrinter.ApplyFormatting(he, 1, 1)
-            ReportPrinter.WriteTitle2(labels(3), 0, he)
+            ReportPrinter.WriteSectionTitle(labels(3), 0, he)
             ReportPrinter.ApplyTabStops(rulers(7), he)
             ReportPrinter.ApplyFormatting(he, 1, 0)
             ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(201726), 0, StringTable.GetString(128886), 0, labels(44), 0, labels(45), 0, labels(47), 0, he)
@@ -734,7 +734,7 @@ Module RowPredictor
             ReportPrinter.WriteTitleBlock(he)
             ReportPrinter.ApplyTabStops(rulers(1), he)
             ReportPrinter.ApplyFormatting(he, 1, 1)
-            ReportPrinter.WriteTitle2(labels(6), 0, he)
+            ReportPrinter.WriteSectionTitle(labels(6), 0, he)
             ReportPrinter.ApplyTabStops(rulers(23), he)
             ReportPrinter.WriteCells("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, he)
             ReportPrinter.Invoke(StringTable.GetString(340341), 0, labels(9), 0, labels(18), 0, labels(20), 0, labels(168), 0, labels(169), 0, he)
@@ -744,7 +744,7 @@ Module RowPredictor
             ReportPrinter.WriteTitleBlock(he)
             ReportPrinter.ApplyTabStops(rulers(1), he)
             ReportPrinter.ApplyFormatting(he, 1, 1)
-            ReportPrinter.WriteTitle2(StringTable.GetString(847101), 0, he)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(847101), 0, he)
             ReportPrinter.ApplyTabStops(rulers(19), he)
             ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(799926), 0, StringTable.GetString(204463), 0, "", 0, StringTable.GetString(799954), 0, "", 0, he)
             ReportPrinter.WriteRow(StringTable.GetString(799228), 0, StringTable.GetString(797856), 0, StringTable.GetString(836215), 0, StringTable.GetString(799939), 0, StringTable.GetString(800021), 0, StringTable.GetString(799438), 0, StringTable.GetString(799963), 0, "", 0, he)
@@ -754,7 +754,7 @@ Module RowPredictor
             he.TitleRuler = rulers(6).Clone
             ReportPrinter.WriteTitleBlock(he)
             ReportPrinter.ApplyFormatting(he, 1, 1)
-            ReportPrinter.WriteTitle2(StringTable.GetString(1169276), 0, he)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(1169276), 0, he)
             ReportPrinter.ApplyTabStops(rulers(10), he)
             ReportPrinter.Invoke("", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, he)
             ReportPrinter.Invoke(StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, he)
@@ -763,7 +763,7 @@ Module RowPredictor
             he.TitleRuler = rulers(6).Clone
             ReportPrinter.WriteTitleBlock(he)
             ReportPrinter.ApplyFormatting(he, 1, 1)
-            ReportPrinter.WriteTitle2(StringTable.GetString(1169381), 0, he)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(1169381), 0, he)
             ReportPrinter.ApplyTabStops(rulers(10), he)
             ReportPrinter.Invoke("", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, he)
             ReportPrinter.Invoke(StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, he)
@@ -773,7 +773,7 @@ Module RowPredictor
             ReportPrinter.WriteTitleBlock(he)
             ReportPrinter.ApplyTabStops(rulers(1), he)
             ReportPrinter.ApplyFormatting(he, 1, 1)
-            ReportPrinter.WriteTitle2(StringTable.GetString(857271), 0, he)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(857271), 0, he)
             ReportPrinter.ApplyTabStops(rulers(11), he)
             ReportPrinter.WriteCells(StringTable.GetString(796405), 0, StringTable.GetString(340963), 0, StringTable.GetString(796405), 0, StringTable.GetString(340963), 0, he)
             ReportPrinter.ApplyFormatting(he, 0, 0)
@@ -783,7 +783,7 @@ Module RowPredictor
             ReportPrinter.WriteTitleBlock(he)
             ReportPrinter.ApplyTabStops(rulers(1), he)
             ReportPrinter.ApplyFormatting(he, 1, 1)
-            ReportPrinter.WriteTitle2(StringTable.GetString(858426), 0, he)
+            ReportPrinter.WriteSectionTitle(StringTable.GetString(858426), 0, he)
             ReportPrinter.ApplyTabStops(rulers(5), he)
             ReportPrinter.WriteCells(StringTable.GetString(895647), 0, StringTable.GetString(519933), 0, StringTable.GetString(329283), 0, he)
             ReportPrinter.WriteCells(StringTable.GetString(485590), 0, StringTable.GetString(340341), 0, StringTable.GetString(340341), 0, he)

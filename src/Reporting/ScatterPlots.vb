@@ -140,8 +140,7 @@ Partial Module ScatterPlots
         Dim YMin As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim cloned As DataLimitsType = Me
-            Return cloned
+            Return Me
         End Function
 
         Friend Function Serialize() As String
@@ -254,8 +253,7 @@ Partial Module ScatterPlots
         Dim Colors() As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim cloned As FillStructure = Me
-            Return cloned
+            Return Me
         End Function
 
         ''' <summary>
@@ -328,8 +326,7 @@ Partial Module ScatterPlots
         Dim Size As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim cloned As FontType = Me
-            Return cloned
+            Return Me
         End Function
 
         Friend Sub LoadFont(ByVal source As System.Drawing.Font)
@@ -352,8 +349,7 @@ Partial Module ScatterPlots
         Dim Width As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim cloned As GridParmsType = Me
-            Return cloned
+            Return Me
         End Function
 
         Friend Function Serialize() As String
@@ -384,14 +380,14 @@ Partial Module ScatterPlots
     End Structure
 
     <Serializable()> Structure GroupStatistics
-        Dim c0b4c7760eb05eca1e993266b94bfd2a7 As Double
-        Dim c1263361946712404c34b25c2f34b2a8e As Double
-        Dim c88928f915d7583e2649a99221c58e728 As Integer
-        Dim c97e63d04db660cd7548646d9156af8f2 As Double
-        Dim ca131b048553aca538036f347c256dc43 As Double
-        Dim cb6f75f4ee5da7ea84234feaf39754242 As Double
-        Dim ce29c33727abdf9eeddf1bfabdb7af7ae As Double
-        Dim ce60de715f52663d353aa66b10f9c454b As Double
+        Dim TotalX As Double
+        Dim TotalXX As Double
+        Dim N As Integer
+        Dim TotalXY As Double
+        Dim TotalYY As Double
+        Dim UnusedTotal2 As Double
+        Dim UnusedTotal1 As Double
+        Dim TotalY As Double
         Dim Count As Integer
         Dim SumX As Double
         Dim SumXX As Double
@@ -423,8 +419,7 @@ Partial Module ScatterPlots
         Dim ZVar As String
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim cloned As LabelSubstitutesType = Me
-            Return cloned
+            Return Me
         End Function
 
         ''' <summary>Every substitute label empty and both variable data types 0.</summary>
@@ -440,7 +435,7 @@ Partial Module ScatterPlots
             Initialize()
         End Sub
 
-        Friend Sub c47220991fccaae72dc4658ccf2322dd2()
+        Friend Sub Reset()
             Initialize()
         End Sub
     End Structure
@@ -741,8 +736,7 @@ Partial Module ScatterPlots
         Dim AddToStart As Double
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim cloned As LineAddEndsType = Me
-            Return cloned
+            Return Me
         End Function
 
         Friend Sub Defaults(ByVal addEnds As Integer)
@@ -857,8 +851,7 @@ Partial Module ScatterPlots
         Dim Width As Integer
 
         Friend Function Clone() As Object Implements System.ICloneable.Clone
-            Dim cloned As LineStyleType = Me
-            Return cloned
+            Return Me
         End Function
     End Structure
 
@@ -1010,7 +1003,7 @@ Partial Module ScatterPlots
             End If
         End Sub
 
-        Friend Sub cece52caa8bd58ff0c8649637cc8e17c0(ByVal orientation As Integer)
+        Friend Sub SetOrientation(ByVal orientation As Integer)
             Initialize(orientation)
         End Sub
     End Structure
@@ -1028,13 +1021,13 @@ Partial Module ScatterPlots
             NumCustomDecimals = customDecimals
             DecimalsAuto = customDecimals <= 0
             NumDecimals = customDecimals
-            c71ab737ba43c27871cb9ee614cf112b0()
+            UpdateFormatString()
         End Sub
 
         ''' <summary>
         ''' Rebuilds OutNumberFormatString from the decimals settings.
         ''' </summary>
-        Friend Sub c71ab737ba43c27871cb9ee614cf112b0()
+        Friend Sub UpdateFormatString()
             If Not DecimalsAuto Then NumDecimals = NumCustomDecimals
             OutNumberFormatString = If(DecimalsAuto, "G", "F" & Math.Max(NumDecimals, 0).ToString)
         End Sub
@@ -1244,7 +1237,7 @@ Partial Module ScatterPlots
             Reset()
         End Sub
 
-        Friend Sub c0185d3d3b167029fca4d233eb6979518()
+        Friend Sub SetDefaults()
             Reset()
         End Sub
     End Structure
@@ -1467,7 +1460,7 @@ Partial Module ScatterPlots
     End Structure
 
     <Serializable()> Structure SliceCounter
-        Dim c142bc75dc975d24f21cbc2d3bf3732ff As Integer
+        Dim Count As Integer
         Dim Num As Integer
     End Structure
 

@@ -35,7 +35,7 @@ Namespace Reporting
             For I = 1 To MaxRow
                 If I Mod 50 = 0 Then
                     NoteWriter.AppendText(F.RichTextBox_Notes, StringTable.GetString(920181) & I)
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
                 If FilterEngine.IsRowAllowed(I) Then
                     CellWriter.ReadRecord(I, Pw.NumVars, Pw.Vt, V, ErrorInRow)
@@ -153,7 +153,7 @@ PastLoop1:
                 R(N).Time = Pw.FlipCons - R(N).Time
             Next N
             Pw.LPP.obscount = Pw.N
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             ' With fewer than three valid rows the routine stops with an error. At that point R
             ' has not been trimmed, and labels, GOrder and group statistics do not exist yet.
             If Pw.N < 3 Then
@@ -182,7 +182,7 @@ PastLoop1:
             ' Wg must be sized before ComputeGroupStats fills it.
             ReDim Pw.Wg(Pw.NumGroups)
             ReportWriter3.ComputeGroupStats(Pw, R, F)
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
         End Sub
 
@@ -221,7 +221,7 @@ PastLoop1:
                     ReportPrinter.ApplyTabStops(Q(1), Heading)
                     ReportPrinter.ApplyFormatting(Heading, 1, 1)
                     Heading.FirstSectionTitle = 1
-                    ReportPrinter.WriteTitle2(StringTable.GetString(640000), 0, Heading)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(640000), 0, Heading)
                     ReportPrinter.WriteBlankLine(Heading)
                     ReportPrinter.ApplyFormatting(Heading, 1, 1)
                     If Pw.NumGroups > 1 Then
@@ -314,10 +314,10 @@ PastLoop1:
                             If Row = 0 Then
                                 Heading.TitleRuler = Q(5)
                                 ReportPrinter.WriteTitleBlock(Heading)
-                                ProgressReporter.DoEvents2()
+                                ProgressReporter.DoEvents()
                                 ReportPrinter.ApplyTabStops(Q(1), Heading)
                                 ReportPrinter.ApplyFormatting(Heading, 1, 1)
-                                ReportPrinter.WriteTitle2(StringTable.GetString(1172805), 0, Heading)
+                                ReportPrinter.WriteSectionTitle(StringTable.GetString(1172805), 0, Heading)
                                 ReportPrinter.WriteBlankLine(Heading)
 
                                 If Pw.NumGroups = 1 Then
@@ -360,7 +360,7 @@ PastLoop1:
 
                                         ' Z compares the row's survival with the target on the
                                         ' scale chosen by CL_Type: 1 is linear, 2 is the log of
-                                        ' minus log, and any other value uses MathHelper.ZScore of
+                                        ' minus log, and any other value uses MathHelper.ArcSin of
                                         ' the square roots. ConTimeMin is the first row with Z ≤
                                         ' ZAlpha; ConTimeMax advances while Z ≥ -ZAlpha.
                                         Select Case Pw.CL_Type
@@ -379,7 +379,7 @@ PastLoop1:
                                                     ZStatistic = ZStatistic * GVal * .ST.Value / .ST.SE
                                                 End If
                                             Case Else
-                                                ZStatistic = MathHelper.ZScore(Math.Sqrt(.ST.Value)) - MathHelper.ZScore(Math.Sqrt(1 - PctLen))
+                                                ZStatistic = MathHelper.ArcSin(Math.Sqrt(.ST.Value)) - MathHelper.ArcSin(Math.Sqrt(1 - PctLen))
                                                 ZStatistic = ZStatistic * Math.Sqrt(Math.Abs(.ST.Value * (1 - .ST.Value)))
                                                 ZStatistic = (ZStatistic + ZStatistic) / .ST.SE
                                         End Select
@@ -483,14 +483,14 @@ PastLoop1:
                                 If Row = 0 Then
                                     Heading.TitleRuler = Q(5)
                                     ReportPrinter.WriteTitleBlock(Heading)
-                                    ProgressReporter.DoEvents2()
+                                    ProgressReporter.DoEvents()
                                     ReportPrinter.ApplyTabStops(Q(1), Heading)
                                     ReportPrinter.ApplyFormatting(Heading, 1, 1)
                                     ReportPrinter.WriteBlankLine(Heading)
                                     If Pw.NumGroups = 1 Then
-                                        ReportPrinter.WriteTitle2(StringTable.GetString(695985), 0, Heading)
+                                        ReportPrinter.WriteSectionTitle(StringTable.GetString(695985), 0, Heading)
                                     Else
-                                        ReportPrinter.WriteTitle2(StringTable.GetString(1173063) & Pw.GroupName & StringTable.GetString(567839) & Pw.GroupLabels(G), 0, Heading)
+                                        ReportPrinter.WriteSectionTitle(StringTable.GetString(1173063) & Pw.GroupName & StringTable.GetString(567839) & Pw.GroupLabels(G), 0, Heading)
                                     End If
                                     ReportPrinter.WriteBlankLine(Heading)
                                     ReportPrinter.ApplyTabStops(Q(4), Heading)
@@ -549,7 +549,7 @@ PastLoop1:
                             0, 1, 1, 1, 1, 0, 1)
                     ReportPrinter.ApplyFormatting(Heading, 1, 1)
                     Heading.FirstSectionTitle = 1
-                    ReportPrinter.WriteTitle2(StringTable.GetString(1084610), 0, Heading)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(1084610), 0, Heading)
                     ReportPrinter.WriteCells(StringTable.GetString(800119), 0, Heading)
                     ReportPrinter.ApplyFormatting(Heading, 0, 0)
                     ReportPrinter.WriteCells(StringTable.GetString(1173161), 0, Heading)
@@ -593,7 +593,7 @@ PastLoop1:
                     If Pw.NumGroups > 2 Then
                         ReportPrinter.ApplyFormatting(Heading, 1, 1)
                         Heading.FirstSectionTitle = 1
-                        ReportPrinter.WriteTitle2(StringTable.GetString(1173483), 0, Heading)
+                        ReportPrinter.WriteSectionTitle(StringTable.GetString(1173483), 0, Heading)
                         ReportPrinter.WriteCells(StringTable.GetString(800119), 0, Heading)
                         ReportPrinter.ApplyFormatting(Heading, 0, 0)
                         ReportPrinter.WriteCells(StringTable.GetString(1173546), 0, Heading)
@@ -705,7 +705,7 @@ PastLoop1:
                         ReportPrinter.ApplyTabStops(Q(14), Heading)
                         ReportPrinter.ApplyFormatting(Heading, 1, 1)
                         Heading.FirstSectionTitle = 1
-                        ReportPrinter.WriteTitle2(V(TestNum + 40) & StringTable.GetString(1085376), 0, Heading)
+                        ReportPrinter.WriteSectionTitle(V(TestNum + 40) & StringTable.GetString(1085376), 0, Heading)
                         ReportPrinter.WriteCells("", 0, "", 0, StringTable.GetString(128886), 0, StringTable.GetString(827985), 0, Heading)
                         ReportPrinter.WriteCells(StringTable.GetString(111410), 0, StringTable.GetString(797137), 0, _
                                       StringTable.GetString(340974), 0, StringTable.GetString(797137), 0, Heading)
@@ -759,11 +759,11 @@ PastLoop1:
                         If Row = 0 Then
                             Heading.TitleRuler = Q(5)
                             ReportPrinter.WriteTitleBlock(Heading)
-                            ProgressReporter.DoEvents2()
+                            ProgressReporter.DoEvents()
                             ReportPrinter.ApplyTabStops(Q(1), Heading)
                             ReportPrinter.ApplyFormatting(Heading, 1, 1)
                             ReportPrinter.WriteBlankLine(Heading)
-                            ReportPrinter.WriteTitle2(StringTable.GetString(1173742), 0, Heading)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(1173742), 0, Heading)
                             ReportPrinter.WriteBlankLine(Heading)
 
                             If Pw.NumGroups = 1 Then
@@ -930,11 +930,11 @@ PastLoop1:
                         If Row = 0 Then
                             Heading.TitleRuler = Q(5)
                             ReportPrinter.WriteTitleBlock(Heading)
-                            ProgressReporter.DoEvents2()
+                            ProgressReporter.DoEvents()
                             ReportPrinter.ApplyTabStops(Q(1), Heading)
                             ReportPrinter.ApplyFormatting(Heading, 1, 1)
                             ReportPrinter.WriteBlankLine(Heading)
-                            ReportPrinter.WriteTitle2(StringTable.GetString(695886), 0, Heading)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(695886), 0, Heading)
                             ReportPrinter.WriteBlankLine(Heading)
 
                             If Pw.NumGroups = 1 Then
@@ -990,7 +990,7 @@ PastLoop1:
                                                     ZStatistic = ZStatistic * GVal * .ST.Value / .ST.SE
                                                 End If
                                             Case Else
-                                                ZStatistic = MathHelper.ZScore(Math.Sqrt(.ST.Value)) - MathHelper.ZScore(Math.Sqrt(1 - PctLen))
+                                                ZStatistic = MathHelper.ArcSin(Math.Sqrt(.ST.Value)) - MathHelper.ArcSin(Math.Sqrt(1 - PctLen))
                                                 ZStatistic = ZStatistic * Math.Sqrt(Math.Abs(.ST.Value * (1 - .ST.Value)))
                                                 ZStatistic = (ZStatistic + ZStatistic) / .ST.SE
                                         End Select

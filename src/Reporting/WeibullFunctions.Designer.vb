@@ -27,7 +27,7 @@ Module WeibullFunctions
                     Dim factor As Double
                     factor = 0.173258430976242
                     Dim z As Double
-                    z = (MathHelper.RoundValue(time) - parms(1)) / parms(2)
+                    z = (MathHelper.CommonLog(time) - parms(1)) / parms(2)
                     density = (factor / parms(2)) * Math.Exp(-z * z / 2) / time
                     Dim survival As Double
                     survival = 1 - NormalDistribution.NormalCdf(z)
@@ -272,7 +272,7 @@ Module WeibullFunctions
                                             term = -1.0E+24
                                         End If
                                     Else
-                                        timeValue = MathHelper.RoundValue(timeValue)
+                                        timeValue = MathHelper.CommonLog(timeValue)
                                         z = (timeValue - location) / scale
                                         Select Case .Censor
                                             Case 0
@@ -301,7 +301,7 @@ Module WeibullFunctions
                                                         term = -1.0E+24
                                                     End If
                                                 Else
-                                                    startValue = MathHelper.RoundValue(startValue)
+                                                    startValue = MathHelper.CommonLog(startValue)
                                                     startZ = (startValue - location) / scale
                                                     term = NormalDistribution.NormalCdf(z)
                                                     other = NormalDistribution.NormalCdf(startZ)
@@ -789,7 +789,7 @@ Module WeibullFunctions
                                     Case 1
                                         mean = mean + Math.Log(.Time - threshold) * .Count
                                     Case 2
-                                        mean = mean + MathHelper.RoundValue(.Time - threshold) * .Count
+                                        mean = mean + MathHelper.CommonLog(.Time - threshold) * .Count
                                     Case Else
                                         mean = mean + (.Time - threshold) * .Count
                                 End Select
@@ -801,7 +801,7 @@ Module WeibullFunctions
                                         Case 1
                                             mean = mean + Math.Log(midpoint) * .Count
                                         Case 2
-                                            mean = mean + MathHelper.RoundValue(midpoint) * .Count
+                                            mean = mean + MathHelper.CommonLog(midpoint) * .Count
                                         Case Else
                                             mean = mean + midpoint * .Count
                                     End Select
@@ -834,7 +834,7 @@ Module WeibullFunctions
                                     Case 1
                                         sumSquares = sumSquares + .Count * Math.Pow(Math.Log(.Time - threshold) - location, 2)
                                     Case 2
-                                        sumSquares = sumSquares + .Count * Math.Pow(MathHelper.RoundValue(.Time - threshold) - location, 2)
+                                        sumSquares = sumSquares + .Count * Math.Pow(MathHelper.CommonLog(.Time - threshold) - location, 2)
                                     Case Else
                                         sumSquares = sumSquares + .Count * Math.Pow(.Time - threshold - location, 2)
                                 End Select
@@ -866,7 +866,7 @@ Module WeibullFunctions
             mixFactor = data.MixFactor
             crossover = data.CrossoverProbability
             'generate the candidate points
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
 
             For index = 1 To popSize
                 For parm = 1 To parmCount
@@ -898,7 +898,7 @@ Module WeibullFunctions
                     With panel
                         NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(1019945) & iteration)
                     End With
-                    ProgressReporter.DoEvents2()
+                    ProgressReporter.DoEvents()
                 End If
                 'generate test points
                 replacements = 0
@@ -989,7 +989,7 @@ Module WeibullFunctions
                         With panel
                             NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(1019978) & iteration)
                         End With
-                        ProgressReporter.DoEvents2()
+                        ProgressReporter.DoEvents()
                     End If
                     .wMLE.iter = iteration
                     .wMLE.NwIters = iteration
@@ -1073,7 +1073,7 @@ Module WeibullFunctions
                 Exit Do
             Loop
             'end newton-raphson calculations
-            ProgressReporter.DoEvents2()
+            ProgressReporter.DoEvents()
             'save information matrix
             ReDim .wMLE.Vc1(0 To parmCount, 0 To parmCount)
             For parm = 1 To freeCount

@@ -1,0 +1,517 @@
+Imports Microsoft.VisualBasic.CompilerServices
+
+Namespace Reporting
+    Partial Friend NotInheritable Class ChartForm
+        ''' <summary>
+        ''' Builds per-stratum, per-response two-group summaries from the allowed rows and hands
+        ''' them to CrossProducts.ComputeTests. All arrays are used from index 1, and index 0 is
+        ''' unused.
+        ''' </summary>
+        Private Sub Calculate()
+
+            ReDim _values(_format.MaxVar)
+            For _columnCount = 1 To _format.MaxVar
+                _values(_columnCount) = CType(_format.Data(_columnCount).Var.Clone(), DataTypes.ValueType)
+            Next
+
+            ' Sized for every row. Only the first ObsCount slots are filled because rows can be
+            ' filtered out or dropped.
+            ReDim _entries(_format.RowCount)
+            _format.ObsCount = 0
+            _format.BlockCount = 0
+            ' Each row can add at most one stratum name, so RowCount slots are always enough.
+            ReDim _format.BlockNames(_format.RowCount)
+
+            For _fontSize = 1 To _format.RowCount
+                If _fontSize Mod 50 = 0 Then
+                    ProgressReporter.DoEvents()
+                End If
+                If FilterEngine.IsRowAllowed(_fontSize) Then
+                    CellWriter.ReadRecord(_fontSize, _format.MaxVar, _values, _rowValues, _pointSize)
+
+                    ' _columnIndex is a drop flag, where 0 keeps the row and 1 drops it. Each
+                    ' later check can only set it to 1.
+                    _columnIndex = 0
+                    ' A missing frequency, or one below 1, drops the row. Fractional frequencies
+                    ' of 1 or more are kept. With no frequency variable every row weighs 1.
+                    If _format.FreqVar > 0 Then
+                        If _values(_format.FreqVar).IsMissing Then
+                            _columnIndex = 1
+                        Else
+                            _maxY = CDbl(_rowValues(_values(_format.FreqVar).VarNo))
+                            If _maxY < 1 Then
+                                _columnIndex = 1
+                            End If
+                        End If
+                    Else
+                        _maxY = 1
+                    End If
+
+                    If _values(_format.GroupVar).IsMissing Or _columnIndex = 1 Then
+                        _columnIndex = 1
+                    Else
+                        Dim groupVarNo As Integer = _values(_format.GroupVar).VarNo
+                        ' The value is passed by reference through late binding. Copy-back stores
+                        ' any change made to the argument back into _rowValues.
+                        Dim lateArgs As Object() = New Object() {_rowValues(groupVarNo)}
+                        Dim copyBack As Boolean() = New Boolean() {True}
+                        Dim groupValue As Object = NewLateBinding.LateGet(Nothing, GetType(Strings), StringTable.GetString(488537), lateArgs, Nothing, Nothing, copyBack)
+                        If copyBack(0) Then
+                            _rowValues(groupVarNo) = lateArgs(0)
+                        End If
+                        ' Group 1 is a row whose converted group value equals _fileName. Every
+                        ' other non-missing value is group 0, so a grouping variable with three or
+                        ' more values still yields exactly two groups.
+                        If groupValue = _fileName Then
+                            _minY = 1
+                        Else
+                            _minY = 0
+                        End If
+                    End If
+
+                    If _columnIndex = 0 Then
+                        ReDim _weights(_format.ResponseCount)
+                        _gridLineCount = 0
+                        For _columnCount = 1 To _format.ResponseCount
+                            _labelCount = _format.FirstResponseVar + _columnCount - 1
+                            ' -1.7E+308 marks a missing value throughout this routine.
+                            If _rowValues(_values(_labelCount).VarNo) = -1.7E+308 Then
+                                _gridLineCount = _gridLineCount + 1
+                            End If
+                            _weights(_columnCount) = CDbl(_rowValues(_values(_labelCount).VarNo))
+                        Next
+                        ' A row with every response missing is always dropped.
+                        If _gridLineCount = _format.ResponseCount Then
+                            _columnIndex = 1
+                        End If
+                        ' Without a stratum variable and with several responses, a row missing any
+                        ' response is dropped, so only complete cases are kept. With strata,
+                        ' partly missing rows are kept and each pair of variables only counts rows
+                        ' where both are present.
+                        If _format.BlockVar = 0 And _format.ResponseCount > 1 AndAlso _gridLineCount > 0 Then
+                            _columnIndex = 1
+                        End If
+                    End If
+
+                    If _columnIndex = 0 And _format.BlockVar > 0 Then
+                        ' A blank stratum name drops the row. Names match case-insensitively, and
+                        ' the first spelling seen becomes the stored name.
+                        _exportPath = Trim(CStr(_rowValues(_values(_format.BlockVar).VarNo)))
+                        If Len(_exportPath) = 0 Then
+                            _columnIndex = 1
+                        Else
+                            _tickCount = 0
+                            For _splitIndex = 1 To _format.BlockCount
+                                If UCase(_exportPath) = UCase(_format.BlockNames(_splitIndex)) Then
+                                    _tickCount = _splitIndex
+                                    Exit For
+                                End If
+                            Next
+                            If _tickCount = 0 Then
+                                _format.BlockCount = _format.BlockCount + 1
+                                _format.BlockNames(_format.BlockCount) = _exportPath
+                            End If
+                        End If
+                    Else
+                        ' Without strata the name stays empty, and every entry is later put in
+                        ' stratum 1.
+                        _exportPath = ""
+                    End If
+
+                    If _columnIndex = 0 Then
+                        _format.ObsCount = _format.ObsCount + 1
+                        With _entries(_format.ObsCount)
+                            ReDim .Values(_format.ResponseCount)
+                            ReDim .Placement0(_format.ResponseCount)
+                            ReDim .Placement1(_format.ResponseCount)
+                            .BlockName = _exportPath
+                            .Freq = _maxY
+                            .Group = _minY
+                            For _columnCount = 1 To _format.ResponseCount
+                                .Values(_columnCount) = _weights(_columnCount)
+                            Next
+                        End With
+                    End If
+                End If
+            Next
+
+            ' Keeps at least one stratum, so the per-stratum arrays below are sized and looped
+            ' even without a stratum variable.
+            If _format.BlockCount = 0 Then
+                _format.BlockCount = 1
+            End If
+
+            ' When no row survives, nothing is computed or passed on, and only _caption is set.
+            If _format.ObsCount < 1 Then
+                _caption = StringTable.GetString(1248901)
+                Exit Sub
+            End If
+
+            ' Sorting reorders BlockNames, so BlockIndex is assigned only after this, by looking
+            ' up each entry's name.
+            If _format.BlockVar > 0 Then
+                ColumnWriter.SortGroupNames(_values(_format.BlockVar).VarNo, _format.BlockCount, _format.BlockNames)
+                _format.TableCount = _format.BlockCount
+            Else
+                ' With strata, one table is made per stratum. Otherwise one table is made per
+                ' response variable.
+                _format.TableCount = _format.ResponseCount
+            End If
+
+            For _splitCount = 1 To _format.ObsCount
+                If _format.BlockVar > 0 Then
+                    With _entries(_splitCount)
+                        For _splitIndex = 1 To _format.BlockCount
+                            If UCase(_format.BlockNames(_splitIndex)) = UCase(.BlockName) Then
+                                .BlockIndex = _splitIndex
+                                Exit For
+                            End If
+                        Next
+                    End With
+                Else
+                    _entries(_splitCount).BlockIndex = 1
+                End If
+            Next
+
+            ReDim _seriesData(_format.BlockCount)
+            For _rowIndex = 1 To _format.BlockCount
+                With _seriesData(_rowIndex)
+                    ReDim .UStat(_format.ResponseCount)
+                    ReDim .Covariance(_format.ResponseCount, _format.ResponseCount)
+                    ReDim .N0(_format.ResponseCount, _format.ResponseCount)
+                    ReDim .N1(_format.ResponseCount, _format.ResponseCount)
+                    ReDim .Var0(_format.ResponseCount, _format.ResponseCount)
+                    ReDim .Var1(_format.ResponseCount, _format.ResponseCount)
+                    ReDim .Corr0(_format.ResponseCount, _format.ResponseCount)
+                    ReDim .Corr1(_format.ResponseCount, _format.ResponseCount)
+                End With
+            Next
+
+            For _rowIndex = 1 To _format.BlockCount
+                ReDim _seriesData(_rowIndex).Responses(_format.ResponseCount)
+                For _columnCount = 1 To _format.ResponseCount
+                    With _seriesData(_rowIndex).Responses(_columnCount)
+                        ReDim .AllValues(_format.ObsCount)
+                        ReDim .Values0(_format.ObsCount)
+                        ReDim .Values1(_format.ObsCount)
+                        ReDim .Groups(_format.ObsCount)
+                        ReDim .Freqs(_format.ObsCount)
+                        ReDim .Freqs0(_format.ObsCount)
+                        ReDim .Freqs1(_format.ObsCount)
+                        ' With a single stratum, labels are the plain variable names. Otherwise
+                        ' the label also carries the stratum variable and the stratum name.
+                        If _format.BlockCount <= 1 Then
+                            .Label = _format.ResponseVars(_columnCount).VarName
+                            .ShortLabel = .Label
+                        Else
+                            .Label = _format.ResponseVars(_columnCount).VarName & StringTable.GetString(926351) & _format.BlockVars(1).VarName & StringTable.GetString(567839) & _format.BlockNames(_rowIndex)
+                            .ShortLabel = _format.BlockVars(1).VarName & StringTable.GetString(567839) & _format.BlockNames(_rowIndex)
+                        End If
+                    End With
+                Next
+            Next
+
+            ' Per-response arrays hold only non-missing values. Because of this, Count, Count0 and
+            ' Count1 can differ between responses in the same stratum.
+            For _fontSize = 1 To _format.ObsCount
+                _rowIndex = _entries(_fontSize).BlockIndex
+                For _columnCount = 1 To _format.ResponseCount
+                    If _entries(_fontSize).Values(_columnCount) <> -1.7E+308 Then
+                        With _seriesData(_rowIndex).Responses(_columnCount)
+                            .Count = .Count + 1
+                            .AllValues(.Count) = _entries(_fontSize).Values(_columnCount)
+                            .Groups(.Count) = _entries(_fontSize).Group
+                            .Freqs(.Count) = _entries(_fontSize).Freq
+                            If _entries(_fontSize).Group = 0 Then
+                                .Count0 = .Count0 + 1
+                                .Values0(.Count0) = _entries(_fontSize).Values(_columnCount)
+                                .Freqs0(.Count0) = _entries(_fontSize).Freq
+                            Else
+                                .Count1 = .Count1 + 1
+                                .Values1(.Count1) = _entries(_fontSize).Values(_columnCount)
+                                .Freqs1(.Count1) = _entries(_fontSize).Freq
+                            End If
+                        End With
+                    End If
+                Next
+            Next
+
+            For _rowIndex = 1 To _format.BlockCount
+                For _columnCount = 1 To _format.ResponseCount
+                    With _seriesData(_rowIndex).Responses(_columnCount)
+                        ProgressReporter.ComputeDescriptives(.Count, .AllValues, .Freqs, .TotalN, .Sorted, .SortedFreqs, .Descriptives)
+                        ProgressReporter.ComputeDescriptives(.Count0, .Values0, .Freqs0, .TotalN0, .Sorted0, .SortedFreqs0, .Descriptives0)
+                        ProgressReporter.ComputeDescriptives(.Count1, .Values1, .Freqs1, .TotalN1, .Sorted1, .SortedFreqs1, .Descriptives1)
+
+                        ' StdDev is sqrt(|_xValues(2)| / (_maxX - 1)). For example, 8 with _maxX =
+                        ' 5 gives sqrt(2) = 1.414. Abs keeps Sqrt from receiving a negative value.
+                        ' When _maxX is 1 or less, StdDev is 0 instead of a division by zero.
+                        RegressionMethods.ComputeMomentCoefficients(.TotalN0, _maxX, 1, .Sorted0, .SortedFreqs0, 2, _xValues, _yValues, _panelForm)
+                        .Stats0.Mean = _yValues(1)
+                        If _maxX > 1 Then
+                            .Stats0.StdDev = Math.Sqrt(Math.Abs(_xValues(2)) / (_maxX - 1))
+                        Else
+                            .Stats0.StdDev = 0
+                        End If
+
+                        RegressionMethods.ComputeMomentCoefficients(.TotalN1, _maxX, 1, .Sorted1, .SortedFreqs1, 2, _xValues, _yValues, _panelForm)
+                        .Stats1.Mean = _yValues(1)
+                        If _maxX > 1 Then
+                            .Stats1.StdDev = Math.Sqrt(Math.Abs(_xValues(2)) / (_maxX - 1))
+                        Else
+                            .Stats1.StdDev = 0
+                        End If
+                    End With
+                Next
+            Next
+
+            ' N0 and N1 (i, j) are weighted group counts of rows where responses i and j are both
+            ' present. Their diagonals are the per-variable group sizes used as divisors below.
+            For _splitCount = 1 To _format.ObsCount
+                _rowIndex = _entries(_splitCount).BlockIndex
+                For _minLabel = 1 To _format.ResponseCount
+                    For _bandCount = _minLabel To _format.ResponseCount
+                        If Not (_entries(_splitCount).Values(_minLabel) = -1.7E+308) And Not (_entries(_splitCount).Values(_bandCount) = -1.7E+308) Then
+                            If _entries(_splitCount).Group = 0 Then
+                                _seriesData(_rowIndex).N0(_minLabel, _bandCount) = _seriesData(_rowIndex).N0(_minLabel, _bandCount) + _entries(_splitCount).Freq
+                                If _minLabel <> _bandCount Then
+                                    _seriesData(_rowIndex).N0(_bandCount, _minLabel) = _seriesData(_rowIndex).N0(_minLabel, _bandCount)
+                                End If
+                            Else
+                                _seriesData(_rowIndex).N1(_minLabel, _bandCount) = _seriesData(_rowIndex).N1(_minLabel, _bandCount) + _entries(_splitCount).Freq
+                                If _minLabel <> _bandCount Then
+                                    _seriesData(_rowIndex).N1(_bandCount, _minLabel) = _seriesData(_rowIndex).N1(_minLabel, _bandCount)
+                                End If
+                            End If
+                        End If
+                    Next
+                Next
+
+                ' Builds the sum behind each stratum's U statistic. Every pair of a group-1 row
+                ' and a group-0 row in the same stratum adds ScoreDifference(group-0 value,
+                ' group-1 value) times both frequencies. A -1.7E+308 result adds nothing. The
+                ' pairing makes the cost grow with ObsCount squared.
+                If _entries(_splitCount).Group = 1 Then
+                    For _maxLabel = 1 To _format.ObsCount
+                        If _entries(_maxLabel).Group = 0 And _rowIndex = _entries(_maxLabel).BlockIndex Then
+                            For _columnCount = 1 To _format.ResponseCount
+                                _minX = CrossProducts.ScoreDifference(_format.CompareMethod, _entries(_maxLabel).Values(_columnCount), _entries(_splitCount).Values(_columnCount))
+                                If _minX <> -1.7E+308 Then
+                                    _seriesData(_rowIndex).UStat(_columnCount) = _seriesData(_rowIndex).UStat(_columnCount) + _minX * _entries(_splitCount).Freq * _entries(_maxLabel).Freq
+                                End If
+                            Next
+                        End If
+                    Next
+                End If
+            Next
+
+            ' Turns the pair-score sum into an average per weighted pair. For example, a sum of 12
+            ' with N0 = 4 and N1 = 6 gives 12 / 4 / 6 = 0.5. If either group has no data for the
+            ' variable in a stratum, UStat is 0.
+            For _rowIndex = 1 To _format.BlockCount
+                For _columnCount = 1 To _format.ResponseCount
+                    With _seriesData(_rowIndex)
+                        If .N0(_columnCount, _columnCount) > 0 And .N1(_columnCount, _columnCount) > 0 Then
+                            .UStat(_columnCount) = .UStat(_columnCount) / .N0(_columnCount, _columnCount) / .N1(_columnCount, _columnCount)
+                        Else
+                            .UStat(_columnCount) = 0
+                        End If
+                    End With
+                Next
+            Next
+
+            ' Placement values need the finished N0 and N1 diagonals. A group-0 row gets its
+            ' weighted average score against the group-1 rows of its stratum, divided by N1. A
+            ' group-1 row is scored against group 0 and divided by N0. Argument order matches the
+            ' U sum, so group 0 always comes first.
+            For _splitCount = 1 To _format.ObsCount
+                _rowIndex = _entries(_splitCount).BlockIndex
+                If _entries(_splitCount).Group = 0 Then
+                    For _maxLabel = 1 To _format.ObsCount
+                        If _entries(_maxLabel).Group = 1 And _rowIndex = _entries(_maxLabel).BlockIndex Then
+                            For _columnCount = 1 To _format.ResponseCount
+                                _minX = CrossProducts.ScoreDifference(_format.CompareMethod, _entries(_splitCount).Values(_columnCount), _entries(_maxLabel).Values(_columnCount))
+                                If _minX <> -1.7E+308 Then
+                                    _entries(_splitCount).Placement0(_columnCount) = _entries(_splitCount).Placement0(_columnCount) + _minX * _entries(_maxLabel).Freq / _seriesData(_rowIndex).N1(_columnCount, _columnCount)
+                                End If
+                            Next
+                        End If
+                    Next
+                Else
+                    For _maxLabel = 1 To _format.ObsCount
+                        If _entries(_maxLabel).Group = 0 And _rowIndex = _entries(_maxLabel).BlockIndex Then
+                            For _columnCount = 1 To _format.ResponseCount
+                                _minX = CrossProducts.ScoreDifference(_format.CompareMethod, _entries(_maxLabel).Values(_columnCount), _entries(_splitCount).Values(_columnCount))
+                                If _minX <> -1.7E+308 Then
+                                    _entries(_splitCount).Placement1(_columnCount) = _entries(_splitCount).Placement1(_columnCount) + _minX * _entries(_maxLabel).Freq / _seriesData(_rowIndex).N0(_columnCount, _columnCount)
+                                End If
+                            Next
+                        End If
+                    Next
+                End If
+            Next
+
+            ' Correlations take three passes. This pass sums weighted N, X and Y, the next divides
+            ' to means, and the third accumulates centred squares and cross-products. Only the
+            ' upper triangle (i <= j) is built.
+            For _splitCount = 1 To _format.ObsCount
+                _rowIndex = _entries(_splitCount).BlockIndex
+                For _minLabel = 1 To _format.ResponseCount
+                    For _bandCount = _minLabel To _format.ResponseCount
+                        If Not (_entries(_splitCount).Values(_minLabel) = -1.7E+308) And Not (_entries(_splitCount).Values(_bandCount) = -1.7E+308) Then
+                            With _seriesData(_rowIndex)
+                                If _entries(_splitCount).Group = 0 Then
+                                    .Corr0(_minLabel, _bandCount).N = .Corr0(_minLabel, _bandCount).N + _entries(_splitCount).Freq
+                                    .Corr0(_minLabel, _bandCount).MeanX = .Corr0(_minLabel, _bandCount).MeanX + _entries(_splitCount).Freq * _entries(_splitCount).Values(_minLabel)
+                                    .Corr0(_minLabel, _bandCount).MeanY = .Corr0(_minLabel, _bandCount).MeanY + _entries(_splitCount).Freq * _entries(_splitCount).Values(_bandCount)
+                                Else
+                                    .Corr1(_minLabel, _bandCount).N = .Corr1(_minLabel, _bandCount).N + _entries(_splitCount).Freq
+                                    .Corr1(_minLabel, _bandCount).MeanX = .Corr1(_minLabel, _bandCount).MeanX + _entries(_splitCount).Freq * _entries(_splitCount).Values(_minLabel)
+                                    .Corr1(_minLabel, _bandCount).MeanY = .Corr1(_minLabel, _bandCount).MeanY + _entries(_splitCount).Freq * _entries(_splitCount).Values(_bandCount)
+                                End If
+                            End With
+                        End If
+                    Next
+                Next
+            Next
+
+            For _rowIndex = 1 To _format.BlockCount
+                For _minLabel = 1 To _format.ResponseCount
+                    For _bandCount = _minLabel To _format.ResponseCount
+                        With _seriesData(_rowIndex).Corr0(_minLabel, _bandCount)
+                            If .N > 0 Then
+                                .MeanX = .MeanX / .N
+                                .MeanY = .MeanY / .N
+                            End If
+                        End With
+                        With _seriesData(_rowIndex).Corr1(_minLabel, _bandCount)
+                            If .N > 0 Then
+                                .MeanX = .MeanX / .N
+                                .MeanY = .MeanY / .N
+                            End If
+                        End With
+                    Next
+                Next
+            Next
+
+            ' Uses the means from the previous pass, so this loop must stay after it.
+            For _splitCount = 1 To _format.ObsCount
+                _rowIndex = _entries(_splitCount).BlockIndex
+                For _minLabel = 1 To _format.ResponseCount
+                    For _bandCount = _minLabel To _format.ResponseCount
+                        If Not (_entries(_splitCount).Values(_minLabel) = -1.7E+308) And Not (_entries(_splitCount).Values(_bandCount) = -1.7E+308) Then
+                            If _entries(_splitCount).Group = 0 Then
+                                With _seriesData(_rowIndex).Corr0(_minLabel, _bandCount)
+                                    _lowerBound = _entries(_splitCount).Values(_minLabel) - .MeanX
+                                    _thresholdValue = _entries(_splitCount).Values(_bandCount) - .MeanY
+                                    .SDX = .SDX + _lowerBound * _lowerBound * _entries(_splitCount).Freq
+                                    .SDY = .SDY + _thresholdValue * _thresholdValue * _entries(_splitCount).Freq
+                                    .SXY = .SXY + _lowerBound * _thresholdValue * _entries(_splitCount).Freq
+                                End With
+                            Else
+                                With _seriesData(_rowIndex).Corr1(_minLabel, _bandCount)
+                                    _lowerBound = _entries(_splitCount).Values(_minLabel) - .MeanX
+                                    _thresholdValue = _entries(_splitCount).Values(_bandCount) - .MeanY
+                                    .SDX = .SDX + _lowerBound * _lowerBound * _entries(_splitCount).Freq
+                                    .SDY = .SDY + _thresholdValue * _thresholdValue * _entries(_splitCount).Freq
+                                    .SXY = .SXY + _lowerBound * _thresholdValue * _entries(_splitCount).Freq
+                                End With
+                            End If
+                        End If
+                    Next
+                Next
+            Next
+
+            For _rowIndex = 1 To _format.BlockCount
+                For _minLabel = 1 To _format.ResponseCount
+                    For _bandCount = _minLabel To _format.ResponseCount
+                        With _seriesData(_rowIndex).Corr0(_minLabel, _bandCount)
+                            ' r = SXY / sqrt(SDX * SDY), left at 0 when either sum of squares is
+                            ' 0. For example, SDX = 4, SDY = 9 and SXY = 3 give r = 0.5. The sums
+                            ' then become standard deviations with N - 1, but only when N > 1.
+                            ' Since every frequency is at least 1, a smaller N means the sums are
+                            ' 0.
+                            .r = Math.Sqrt(Math.Abs(.SDX * .SDY))
+                            If .r > 0 Then
+                                .r = .SXY / .r
+                            End If
+                            If .N > 1 Then
+                                .SDX = Math.Sqrt(Math.Abs(.SDX / (.N - 1)))
+                            End If
+                            If .N > 1 Then
+                                .SDY = Math.Sqrt(Math.Abs(.SDY / (.N - 1)))
+                            End If
+                        End With
+                        With _seriesData(_rowIndex).Corr1(_minLabel, _bandCount)
+                            .r = Math.Sqrt(Math.Abs(.SDX * .SDY))
+                            If .r > 0 Then
+                                .r = .SXY / .r
+                            End If
+                            If .N > 1 Then
+                                .SDX = Math.Sqrt(Math.Abs(.SDX / (.N - 1)))
+                            End If
+                            If .N > 1 Then
+                                .SDY = Math.Sqrt(Math.Abs(.SDY / (.N - 1)))
+                            End If
+                        End With
+                        ' The lower triangle is filled from the finished upper cell. Finishing the
+                        ' upper cell first keeps both halves the same.
+                        If _minLabel <> _bandCount Then
+                            _seriesData(_rowIndex).Corr0(_bandCount, _minLabel) = CType(_seriesData(_rowIndex).Corr0(_minLabel, _bandCount).Clone(), SectionVariable.CorrType)
+                            _seriesData(_rowIndex).Corr1(_bandCount, _minLabel) = CType(_seriesData(_rowIndex).Corr1(_minLabel, _bandCount).Clone(), SectionVariable.CorrType)
+                        End If
+                    Next
+                Next
+            Next
+
+            ' Needs UStat already divided and every placement complete. Accumulates weighted
+            ' cross-products of placement deviations from UStat, kept separately for each group.
+            For _splitCount = 1 To _format.ObsCount
+                _rowIndex = _entries(_splitCount).BlockIndex
+                For _minLabel = 1 To _format.ResponseCount
+                    For _bandCount = _minLabel To _format.ResponseCount
+                        With _seriesData(_rowIndex)
+                            If _entries(_splitCount).Group = 0 Then
+                                .Var0(_minLabel, _bandCount) = .Var0(_minLabel, _bandCount) + (_entries(_splitCount).Placement0(_minLabel) - .UStat(_minLabel)) * (_entries(_splitCount).Placement0(_bandCount) - .UStat(_bandCount)) * _entries(_splitCount).Freq
+                            Else
+                                .Var1(_minLabel, _bandCount) = .Var1(_minLabel, _bandCount) + (_entries(_splitCount).Placement1(_minLabel) - .UStat(_minLabel)) * (_entries(_splitCount).Placement1(_bandCount) - .UStat(_bandCount)) * _entries(_splitCount).Freq
+                            End If
+                        End With
+                    Next
+                Next
+            Next
+
+            ' Var holds weighted sums until this loop. Each is divided by N - 1, then by N, and
+            ' the two group terms are added. For example, a sum of 6 with N0 = 4 gives 2 and then
+            ' 0.5. A sum of 10 with N1 = 6 gives 2 and then 0.333, so Covariance is 0.833. When a
+            ' group's N is 1 or less, its term is left out and its Var keeps the raw sum.
+            For _rowIndex = 1 To _format.BlockCount
+                For _minLabel = 1 To _format.ResponseCount
+                    For _bandCount = _minLabel To _format.ResponseCount
+                        With _seriesData(_rowIndex)
+                            If .N0(_minLabel, _bandCount) > 1 Then
+                                .Var0(_minLabel, _bandCount) = .Var0(_minLabel, _bandCount) / (.N0(_minLabel, _bandCount) - 1)
+                                .Covariance(_minLabel, _bandCount) = .Var0(_minLabel, _bandCount) / .N0(_minLabel, _bandCount)
+                                If _minLabel <> _bandCount Then
+                                    .Covariance(_bandCount, _minLabel) = .Covariance(_minLabel, _bandCount)
+                                End If
+                            End If
+                            If .N1(_minLabel, _bandCount) > 1 Then
+                                .Var1(_minLabel, _bandCount) = .Var1(_minLabel, _bandCount) / (.N1(_minLabel, _bandCount) - 1)
+                                .Covariance(_minLabel, _bandCount) = .Covariance(_minLabel, _bandCount) + .Var1(_minLabel, _bandCount) / .N1(_minLabel, _bandCount)
+                                If _minLabel <> _bandCount Then
+                                    .Covariance(_bandCount, _minLabel) = .Covariance(_minLabel, _bandCount)
+                                End If
+                            End If
+                        End With
+                    Next
+                Next
+            Next
+
+            ' Runs last, after every field of _seriesData has been filled.
+            CrossProducts.ComputeTests(_format, _seriesData, _gridCube)
+
+        End Sub
+
+    End Class
+End Namespace
