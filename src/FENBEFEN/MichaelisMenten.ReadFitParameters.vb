@@ -47,11 +47,11 @@ Partial Public NotInheritable Class MichaelisMenten
 			D.Dbl = 2
 		End If
 
-        D.FmtB = ValueFormatter.StringPrecision2(E(68).ParagraphValues(0), D.Dbl)
-		D.FmtPr = ValueFormatter.StringPrecision2(E(67).ParagraphValues(0), D.Dbl)
-		D.FmtX = ValueFormatter.StringPrecision2(E(66).ParagraphValues(0), D.Dbl)
-		D.FmtY = ValueFormatter.StringPrecision2(E(65).ParagraphValues(0), D.Dbl)
-		D.FmtSS = ValueFormatter.StringPrecision2(E(64).ParagraphValues(0), D.Dbl)
+        D.FmtB = ValueFormatter.GetFormat(E(68).ParagraphValues(0), D.Dbl)
+		D.FmtPr = ValueFormatter.GetFormat(E(67).ParagraphValues(0), D.Dbl)
+		D.FmtX = ValueFormatter.GetFormat(E(66).ParagraphValues(0), D.Dbl)
+		D.FmtY = ValueFormatter.GetFormat(E(65).ParagraphValues(0), D.Dbl)
+		D.FmtSS = ValueFormatter.GetFormat(E(64).ParagraphValues(0), D.Dbl)
 
         RandomSource.SeedFrom(E(63).ParagraphValues(0), D.Seed)
 		D.MCActive = Math.Abs(MathHelper.fCEditVal(E(45).ParagraphValues(0)))

@@ -141,7 +141,7 @@ Partial Public NotInheritable Class PanelFrm
         'Refresh the lists in the panels
         ButtonMetrics.FillPanelControls(ControlDefs, NumFields, Me)
 
-        NoteWriter.AppendText(RichTextBox_Notes, StringTable.GetString(336857) & ValueFormatter.FormatNotes(cTmpProcID, False) & StringTable.GetString(336876))
+        NoteWriter.AppendText(RichTextBox_Notes, StringTable.GetString(336857) & ValueFormatter.Quote(cTmpProcID, False) & StringTable.GetString(336876))
         TempID = ""
         Cursor.Current = Cursors.Default
         If ReportSettings.DocumentInfo.LicenseNumber <> 0 Then

@@ -139,9 +139,9 @@ Partial Public NotInheritable Class Prop2Inference2014
 
             Select Case Profile.equalv
                 Case 1
-                    c.Footers(c.FooterCount) = StringTable.GetString(1187018) & ValueFormatter.FormatPercent(CStr(Profile.sm1), False) & StringTable.GetString(1187087)
+                    c.Footers(c.FooterCount) = StringTable.GetString(1187018) & ValueFormatter.Quote(CStr(Profile.sm1), False) & StringTable.GetString(1187087)
                 Case 2
-                    c.Footers(c.FooterCount) = StringTable.GetString(1187018) & ValueFormatter.FormatPercent(CStr(Profile.sm1), False) & StringTable.GetString(1187136)
+                    c.Footers(c.FooterCount) = StringTable.GetString(1187018) & ValueFormatter.Quote(CStr(Profile.sm1), False) & StringTable.GetString(1187136)
             End Select
         End If
 
@@ -211,9 +211,9 @@ Partial Public NotInheritable Class Prop2Inference2014
 
             Select Case Profile.equalv
                 Case 1
-                    x.Footers(1) = StringTable.GetString(1187018) & ValueFormatter.FormatPercent(CStr(Profile.sm1), False) & StringTable.GetString(1187087)
+                    x.Footers(1) = StringTable.GetString(1187018) & ValueFormatter.Quote(CStr(Profile.sm1), False) & StringTable.GetString(1187087)
                 Case 2
-                    x.Footers(1) = StringTable.GetString(1187018) & ValueFormatter.FormatPercent(CStr(Profile.sm1), False) & StringTable.GetString(1187136)
+                    x.Footers(1) = StringTable.GetString(1187018) & ValueFormatter.Quote(CStr(Profile.sm1), False) & StringTable.GetString(1187136)
             End Select
         End If
         MatrixPrinter.PrintMatrixData(x, _heModel)

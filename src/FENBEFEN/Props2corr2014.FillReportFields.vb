@@ -25,22 +25,22 @@ Partial Public NotInheritable Class Props2corr2014
 		_calcState.InputRecord.Kappa = Abs(Reporting.MathHelper.ReadDouble(_dataRows(44).ParagraphValues(0)))
 
 		' Every text uses the same _lookupOffset, so changing it shifts all labels together.
-		_calcState.TitleText = Reporting.ValueFormatter.GetText(_dataRows(457).ParagraphValues(0), _lookupOffset)
-		_calcState.SubtitleText = Reporting.ValueFormatter.GetText(_dataRows(456).ParagraphValues(0), _lookupOffset)
-		_calcState.SizeLabel = Reporting.ValueFormatter.GetText(_dataRows(20).ParagraphValues(0), _lookupOffset)
-		_calcState.LevelLabel = Reporting.ValueFormatter.GetText(_dataRows(7).ParagraphValues(0), _lookupOffset)
-		_calcState.PowerLabel = Reporting.ValueFormatter.GetText(_dataRows(19).ParagraphValues(0), _lookupOffset)
-		_calcState.SampleLabel = Reporting.ValueFormatter.GetText(_dataRows(20).ParagraphValues(0), _lookupOffset)
-		_calcState.AlphaLabel = Reporting.ValueFormatter.GetText(_dataRows(15).ParagraphValues(0), _lookupOffset)
+		_calcState.TitleText = Reporting.ValueFormatter.GetFormat(_dataRows(457).ParagraphValues(0), _lookupOffset)
+		_calcState.SubtitleText = Reporting.ValueFormatter.GetFormat(_dataRows(456).ParagraphValues(0), _lookupOffset)
+		_calcState.SizeLabel = Reporting.ValueFormatter.GetFormat(_dataRows(20).ParagraphValues(0), _lookupOffset)
+		_calcState.LevelLabel = Reporting.ValueFormatter.GetFormat(_dataRows(7).ParagraphValues(0), _lookupOffset)
+		_calcState.PowerLabel = Reporting.ValueFormatter.GetFormat(_dataRows(19).ParagraphValues(0), _lookupOffset)
+		_calcState.SampleLabel = Reporting.ValueFormatter.GetFormat(_dataRows(20).ParagraphValues(0), _lookupOffset)
+		_calcState.AlphaLabel = Reporting.ValueFormatter.GetFormat(_dataRows(15).ParagraphValues(0), _lookupOffset)
 
 		' The heading reuses row 457, so it matches TitleText.
-		_cellRow.HeadingText = Reporting.ValueFormatter.GetText(_dataRows(457).ParagraphValues(0), _lookupOffset)
-		_cellRow.AlphaLabel = Reporting.ValueFormatter.GetText(_dataRows(15).ParagraphValues(0), _lookupOffset)
-		_cellRow.LevelLabel = Reporting.ValueFormatter.GetText(_dataRows(7).ParagraphValues(0), _lookupOffset)
-		_cellRow.PowerLabel = Reporting.ValueFormatter.GetText(_dataRows(19).ParagraphValues(0), _lookupOffset)
-		_cellRow.SampleLabel = Reporting.ValueFormatter.GetText(_dataRows(20).ParagraphValues(0), _lookupOffset)
-		_cellRow.LowerLabel = Reporting.ValueFormatter.GetText(_dataRows(508).ParagraphValues(0), _lookupOffset)
-		_cellRow.UpperLabel = Reporting.ValueFormatter.GetText(_dataRows(509).ParagraphValues(0), _lookupOffset)
+		_cellRow.HeadingText = Reporting.ValueFormatter.GetFormat(_dataRows(457).ParagraphValues(0), _lookupOffset)
+		_cellRow.AlphaLabel = Reporting.ValueFormatter.GetFormat(_dataRows(15).ParagraphValues(0), _lookupOffset)
+		_cellRow.LevelLabel = Reporting.ValueFormatter.GetFormat(_dataRows(7).ParagraphValues(0), _lookupOffset)
+		_cellRow.PowerLabel = Reporting.ValueFormatter.GetFormat(_dataRows(19).ParagraphValues(0), _lookupOffset)
+		_cellRow.SampleLabel = Reporting.ValueFormatter.GetFormat(_dataRows(20).ParagraphValues(0), _lookupOffset)
+		_cellRow.LowerLabel = Reporting.ValueFormatter.GetFormat(_dataRows(508).ParagraphValues(0), _lookupOffset)
+		_cellRow.UpperLabel = Reporting.ValueFormatter.GetFormat(_dataRows(509).ParagraphValues(0), _lookupOffset)
 	End Sub
 End Class
 End Namespace

@@ -114,9 +114,9 @@ Partial Public NotInheritable Class ZIPcode
                 LowerLimit = .Kappa - RegSumInstance.ZAlpha * .Eta
                 UpperLimit = .Kappa + RegSumInstance.ZAlpha * .Eta
 
-                _rowValues(7) = ValueFormatter.FormatWithSpacing(Spacing, LowerLimit, _formatStrings(9))
+                _rowValues(7) = ValueFormatter.FormatNumber(Spacing, LowerLimit, _formatStrings(9))
 
-                _rowValues(8) = ValueFormatter.FormatWithSpacing(Spacing, UpperLimit, _formatStrings(9))
+                _rowValues(8) = ValueFormatter.FormatNumber(Spacing, UpperLimit, _formatStrings(9))
 
             End With
 
@@ -292,7 +292,7 @@ Partial Public NotInheritable Class ZIPcode
 
                 Rate = .Kappa / CaseWeight * RegSumInstance.Exposure
 
-                _rowValues(2) = ValueFormatter.FormatWithSpacing(Spacing, Rate, _formatStrings(9))
+                _rowValues(2) = ValueFormatter.FormatNumber(Spacing, Rate, _formatStrings(9))
 
                 Lambda = .Theta / CaseWeight * RegSumInstance.Exposure
 

@@ -81,13 +81,13 @@ Partial Friend NotInheritable Class AnalysisReport
 		Else
 			Alignment = 2
 		End If
-		SubtitleText = ValueFormatter.FormatLevel(Grids(27).ParagraphValues(0),Alignment)
-		XLabel = ValueFormatter.FormatLevel(Grids(28).ParagraphValues(0),Alignment)
-		NoteText = ValueFormatter.FormatLevel(Grids(29).ParagraphValues(0),Alignment)
-		FileName = ValueFormatter.FormatLevel(Grids(30).ParagraphValues(0),Alignment)
-		HeaderText = ValueFormatter.FormatLevel(Grids(31).ParagraphValues(0),Alignment)
-		FooterText = ValueFormatter.FormatLevel(Grids(32).ParagraphValues(0),Alignment)
-		YLabel = ValueFormatter.FormatLevel(Grids(44).ParagraphValues(0),Alignment)
+		SubtitleText = ValueFormatter.GetFormat(Grids(27).ParagraphValues(0),Alignment)
+		XLabel = ValueFormatter.GetFormat(Grids(28).ParagraphValues(0),Alignment)
+		NoteText = ValueFormatter.GetFormat(Grids(29).ParagraphValues(0),Alignment)
+		FileName = ValueFormatter.GetFormat(Grids(30).ParagraphValues(0),Alignment)
+		HeaderText = ValueFormatter.GetFormat(Grids(31).ParagraphValues(0),Alignment)
+		FooterText = ValueFormatter.GetFormat(Grids(32).ParagraphValues(0),Alignment)
+		YLabel = ValueFormatter.GetFormat(Grids(44).ParagraphValues(0),Alignment)
 
 
 		MinDepth = CInt(Grids(9).ParagraphValues(0))

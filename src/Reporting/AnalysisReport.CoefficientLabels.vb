@@ -6,7 +6,7 @@ Namespace Reporting
             ' CInt rounds to the nearest integer, with halves going to even, so 2.5 becomes 2 and
             ' 3.5 becomes 4.
             Dim level As Integer = CInt(Grids(186).ParagraphValues(0))
-            Dim format As String = ValueFormatter.FormatLevel(level, Alignment)
+            Dim format As String = ValueFormatter.GetFormat(level, Alignment)
             ' The upper bound is GroupCount, giving indexes 0 to GroupCount; the loop below reads
             ' only 1 to GroupCount. When GroupCount is 0 the loop body never runs.
             Dim labels(Parameters2.GroupCount) As String

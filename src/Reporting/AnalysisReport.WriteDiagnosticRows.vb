@@ -148,9 +148,9 @@ Partial Friend NotInheritable Class AnalysisReport
                                 Next
                             Case 7
                                 _rowValues(3) = ValueFormatter.FormatValue(.ResidP, SubtitleText)
-                                _rowValues(4) = ValueFormatter.RangeFlag(System.Math.Abs(.ResidP), Parameters2.ResidPMinMax, 15)
+                                _rowValues(4) = ValueFormatter.FormatBar(System.Math.Abs(.ResidP), Parameters2.ResidPMinMax, 15)
                                 _rowValues(5) = ValueFormatter.FormatValue(.ResidD, SubtitleText)
-                                _rowValues(6) = ValueFormatter.RangeFlag(System.Math.Abs(.ResidD), Parameters2.ResidDMinMax, 15)
+                                _rowValues(6) = ValueFormatter.FormatBar(System.Math.Abs(.ResidD), Parameters2.ResidDMinMax, 15)
 
                                 'Hat
                                 Scale = 0.0#
@@ -161,7 +161,7 @@ Partial Friend NotInheritable Class AnalysisReport
                                     Scale = .Hat(IterationCount)
                                 Next
                                 _rowValues(7) = ValueFormatter.FormatValue(Scale, SubtitleText)
-                                _rowValues(8) = ValueFormatter.RangeFlag(System.Math.Abs(Scale), Parameters2.HatMinMax, 15)
+                                _rowValues(8) = ValueFormatter.FormatBar(System.Math.Abs(Scale), Parameters2.HatMinMax, 15)
 
                             Case 8 'DFBeta
                                 ' Starting at 1 and stepping by 2 puts each coefficient's value in
@@ -171,7 +171,7 @@ Partial Friend NotInheritable Class AnalysisReport
                                 For IterationCount = RightMargin To Mode
                                     PageSize += 2
                                     _rowValues(PageSize) = ValueFormatter.FormatValue(.DFBeta(MaxRows, IterationCount), YLabel)
-                                    _rowValues(PageSize + 1) = ValueFormatter.RangeFlag(System.Math.Abs(.DFBeta(MaxRows, IterationCount)), Parameters2.DFBetaMinMax(IterationCount), 15)
+                                    _rowValues(PageSize + 1) = ValueFormatter.FormatBar(System.Math.Abs(.DFBeta(MaxRows, IterationCount)), Parameters2.DFBetaMinMax(IterationCount), 15)
                                 Next
 
                             Case 9 'Covariate Pattern 
@@ -179,22 +179,22 @@ Partial Friend NotInheritable Class AnalysisReport
                                 ' actual group; otherwise the row stays blank.
                                 If .CI(0) > 0 Then
                                     _rowValues(3) = ValueFormatter.FormatValue(.Hat(MaxRows), SubtitleText)
-                                    _rowValues(4) = ValueFormatter.RangeFlag(System.Math.Abs(.Hat(MaxRows)), Parameters2.HatMinMax, 15)
+                                    _rowValues(4) = ValueFormatter.FormatBar(System.Math.Abs(.Hat(MaxRows)), Parameters2.HatMinMax, 15)
                                     _rowValues(5) = ValueFormatter.FormatValue(.DFC(MaxRows), SubtitleText)
-                                    _rowValues(6) = ValueFormatter.RangeFlag(System.Math.Abs(.DFC(MaxRows)), Parameters2.DFCMinMax, 15)
+                                    _rowValues(6) = ValueFormatter.FormatBar(System.Math.Abs(.DFC(MaxRows)), Parameters2.DFCMinMax, 15)
                                     _rowValues(7) = ValueFormatter.FormatValue(.DFCBar(MaxRows), SubtitleText)
-                                    _rowValues(8) = ValueFormatter.RangeFlag(System.Math.Abs(.DFCBar(MaxRows)), Parameters2.DFCBarMinMax, 15)
+                                    _rowValues(8) = ValueFormatter.FormatBar(System.Math.Abs(.DFCBar(MaxRows)), Parameters2.DFCBarMinMax, 15)
                                 End If
 
                             Case 10 'Goodness of fit 
 
                                 If .CI(0) > 0 Then
                                     _rowValues(3) = ValueFormatter.FormatValue(.Hat(MaxRows), SubtitleText)
-                                    _rowValues(4) = ValueFormatter.RangeFlag(System.Math.Abs(.Hat(MaxRows)), Parameters2.HatMinMax, 15)
+                                    _rowValues(4) = ValueFormatter.FormatBar(System.Math.Abs(.Hat(MaxRows)), Parameters2.HatMinMax, 15)
                                     _rowValues(5) = ValueFormatter.FormatValue(.DFDev(MaxRows), SubtitleText)
-                                    _rowValues(6) = ValueFormatter.RangeFlag(System.Math.Abs(.DFDev(MaxRows)), Parameters2.DFDevMinMax, 15)
+                                    _rowValues(6) = ValueFormatter.FormatBar(System.Math.Abs(.DFDev(MaxRows)), Parameters2.DFDevMinMax, 15)
                                     _rowValues(7) = ValueFormatter.FormatValue(.DFChi2(MaxRows), SubtitleText)
-                                    _rowValues(8) = ValueFormatter.RangeFlag(System.Math.Abs(.DFChi2(MaxRows)), Parameters2.DFChi2MinMax, 15)
+                                    _rowValues(8) = ValueFormatter.FormatBar(System.Math.Abs(.DFChi2(MaxRows)), Parameters2.DFChi2MinMax, 15)
                                 End If
                         End Select
                     End If

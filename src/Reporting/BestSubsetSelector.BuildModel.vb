@@ -58,13 +58,13 @@ Partial Friend NotInheritable Class BestSubsetSelector
             DefaultIndex = 2
         End If
         With Me
-            .NoteText = ValueFormatter.FormatLevel(LayerItems(27).Mat(0), DefaultIndex)
-            .InputFilePath = ValueFormatter.FormatLevel(LayerItems(28).Mat(0), DefaultIndex)
-            .ExportFileName = ValueFormatter.FormatLevel(LayerItems(29).Mat(0), DefaultIndex)
-            .ErrorMessage = ValueFormatter.FormatLevel(LayerItems(30).Mat(0), DefaultIndex)
-            .LabelX = ValueFormatter.FormatLevel(LayerItems(31).Mat(0), DefaultIndex)
-            .LabelY = ValueFormatter.FormatLevel(LayerItems(32).Mat(0), DefaultIndex)
-            .OutputFilePath = ValueFormatter.FormatLevel(LayerItems(44).Mat(0), DefaultIndex)
+            .NoteText = ValueFormatter.GetFormat(LayerItems(27).Mat(0), DefaultIndex)
+            .InputFilePath = ValueFormatter.GetFormat(LayerItems(28).Mat(0), DefaultIndex)
+            .ExportFileName = ValueFormatter.GetFormat(LayerItems(29).Mat(0), DefaultIndex)
+            .ErrorMessage = ValueFormatter.GetFormat(LayerItems(30).Mat(0), DefaultIndex)
+            .LabelX = ValueFormatter.GetFormat(LayerItems(31).Mat(0), DefaultIndex)
+            .LabelY = ValueFormatter.GetFormat(LayerItems(32).Mat(0), DefaultIndex)
+            .OutputFilePath = ValueFormatter.GetFormat(LayerItems(44).Mat(0), DefaultIndex)
         End With
 
         HeaderCount = CInt(LayerItems(9).Mat(0))

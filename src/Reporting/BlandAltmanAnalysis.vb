@@ -109,10 +109,10 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
         ValueTools.FillLabels(procedureNumber, _legends)
 
         'update variables, etc.
-        _title = ValueFormatter.GetVariableLabel(_measurementItems(7).ParagraphValues(0), _precision)
-        _xAxisLabel = ValueFormatter.GetVariableLabel(_measurementItems(9).ParagraphValues(0), _precision)
-        _unitLabel = ValueFormatter.GetVariableLabel(_measurementItems(10).ParagraphValues(0), _precision)
-        _yAxisLabel = ValueFormatter.GetVariableLabel(_measurementItems(8).ParagraphValues(0), _precision)
+        _title = ValueFormatter.GetFormat(_measurementItems(7).ParagraphValues(0), _precision)
+        _xAxisLabel = ValueFormatter.GetFormat(_measurementItems(9).ParagraphValues(0), _precision)
+        _unitLabel = ValueFormatter.GetFormat(_measurementItems(10).ParagraphValues(0), _precision)
+        _yAxisLabel = ValueFormatter.GetFormat(_measurementItems(8).ParagraphValues(0), _precision)
 
         ReDim _columnWidths(0)
         ReDim _rowHeights(0)

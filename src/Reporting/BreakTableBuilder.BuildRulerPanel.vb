@@ -168,7 +168,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
 
             ReportPrinter.WriteBlankLine(Header)
 
-            ReportPrinter.WriteCells(StringTable.GetString(1338266) & ResultItems(d).Label & StringTable.GetString(567839) & ValueFormatter.FmtImg(ResultItems(d).Measure, False) & StringTable.GetString(198807), 0, Header)
+            ReportPrinter.WriteCells(StringTable.GetString(1338266) & ResultItems(d).Label & StringTable.GetString(567839) & ValueFormatter.QuoteNumber(ResultItems(d).Measure, False) & StringTable.GetString(198807), 0, Header)
 
             If d = 2 Then
                 ' The / operator divides as Double, so a Total of 7 prints as 3.5 rather than 3.

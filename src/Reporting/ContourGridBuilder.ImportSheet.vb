@@ -72,8 +72,8 @@ Partial Friend NotInheritable Class ContourGridBuilder
         Attempts = CInt(SeriesInfos(74).Values(0))
         ' A stored 1 becomes 0, and any other value becomes 2.
         If Attempts = 1 Then Attempts = 0 Else Attempts = 2
-        TargetFileName = ValueFormatter.BuildFileName(SeriesInfos(135).Values(0), Attempts)
-        SourceFileName = ValueFormatter.BuildFileName(SeriesInfos(136).Values(0), Attempts)
+        TargetFileName = ValueFormatter.GetFormat(SeriesInfos(135).Values(0), Attempts)
+        SourceFileName = ValueFormatter.GetFormat(SeriesInfos(136).Values(0), Attempts)
         Timeout = NextLevel(CInt(MathHelper.ReadDouble(SeriesInfos(122).Values(0))))
         Retries = NextLevel(CInt(MathHelper.ReadDouble(SeriesInfos(123).Values(0))))
         RunCount = CInt(MathHelper.ReadDouble(SeriesInfos(124).Values(0)))

@@ -27,10 +27,10 @@ Namespace Reporting
 
             ValueTools.GetPatterns(Formtype, Labels)
 
-            Me.AxisName = ValueFormatter.GetVarName(Entries(169).ParagraphValues(0), SampleSize)
-            Me.SeriesName = ValueFormatter.GetVarName(Entries(171).ParagraphValues(0), SampleSize)
-            Me.GroupName = ValueFormatter.GetVarName(Entries(172).ParagraphValues(0), SampleSize)
-            Me.LegendText = ValueFormatter.GetVarName(Entries(170).ParagraphValues(0), SampleSize)
+            Me.AxisName = ValueFormatter.GetFormat(Entries(169).ParagraphValues(0), SampleSize)
+            Me.SeriesName = ValueFormatter.GetFormat(Entries(171).ParagraphValues(0), SampleSize)
+            Me.GroupName = ValueFormatter.GetFormat(Entries(172).ParagraphValues(0), SampleSize)
+            Me.LegendText = ValueFormatter.GetFormat(Entries(170).ParagraphValues(0), SampleSize)
 
             HypothesisTests.ApplyInputsPercent(1, Profiles(0), Entries)
 

@@ -181,10 +181,10 @@ Namespace Reporting
             RandomSource.SetProgressbar(0.0!)
             InitializeRulers()
             ValueTools.ReadOptions(Lines, ColumnHeaders) 'Read in Options Grid
-            Me.FooterText = ValueFormatter.GetColumnName(ReportSections(169).VarValue(0), RowCount)
-            Me.XAxisTitle = ValueFormatter.GetColumnName(ReportSections(171).VarValue(0), RowCount)
-            Me.ChartTitle = ValueFormatter.GetColumnName(ReportSections(172).VarValue(0), RowCount)
-            Me.YAxisTitle = ValueFormatter.GetColumnName(ReportSections(170).VarValue(0), RowCount)
+            Me.FooterText = ValueFormatter.GetFormat(ReportSections(169).VarValue(0), RowCount)
+            Me.XAxisTitle = ValueFormatter.GetFormat(ReportSections(171).VarValue(0), RowCount)
+            Me.ChartTitle = ValueFormatter.GetFormat(ReportSections(172).VarValue(0), RowCount)
+            Me.YAxisTitle = ValueFormatter.GetFormat(ReportSections(170).VarValue(0), RowCount)
             HypothesisTests.ApplyInputsPercent(1, Records(0), ReportSections)
             ' Abs makes a negative entry count as positive, and CInt rounds to the nearest
             ' integer. For example, -1000 gives 1000.

@@ -37,14 +37,14 @@ Partial Friend NotInheritable Class CrossTabAnalyzer
         End If
 
         'Variable labels
-        _lineStyle.XName = ValueFormatter.VariableLabel(_sectionItems(133).Values(0), _lineStyle.LabelMode)
-        _lineStyle.YName = ValueFormatter.VariableLabel(_sectionItems(134).Values(0), _lineStyle.LabelMode)
-        _lineStyle.LName = ValueFormatter.VariableLabel(_sectionItems(137).Values(0), _lineStyle.LabelMode)
-        _lineStyle.CName = ValueFormatter.VariableLabel(_sectionItems(13).Values(0), _lineStyle.LabelMode)
-        _lineStyle.RName = ValueFormatter.VariableLabel(_sectionItems(69).Values(0), _lineStyle.LabelMode)
-        _lineStyle.PName = ValueFormatter.VariableLabel(_sectionItems(75).Values(0), _lineStyle.LabelMode)
-        _lineStyle.SName = ValueFormatter.VariableLabel(_sectionItems(13).Values(0), _lineStyle.LabelMode)
-        _lineStyle.TName = ValueFormatter.VariableLabel(_sectionItems(70).Values(0), _lineStyle.LabelMode)
+        _lineStyle.XName = ValueFormatter.GetFormat(_sectionItems(133).Values(0), _lineStyle.LabelMode)
+        _lineStyle.YName = ValueFormatter.GetFormat(_sectionItems(134).Values(0), _lineStyle.LabelMode)
+        _lineStyle.LName = ValueFormatter.GetFormat(_sectionItems(137).Values(0), _lineStyle.LabelMode)
+        _lineStyle.CName = ValueFormatter.GetFormat(_sectionItems(13).Values(0), _lineStyle.LabelMode)
+        _lineStyle.RName = ValueFormatter.GetFormat(_sectionItems(69).Values(0), _lineStyle.LabelMode)
+        _lineStyle.PName = ValueFormatter.GetFormat(_sectionItems(75).Values(0), _lineStyle.LabelMode)
+        _lineStyle.SName = ValueFormatter.GetFormat(_sectionItems(13).Values(0), _lineStyle.LabelMode)
+        _lineStyle.TName = ValueFormatter.GetFormat(_sectionItems(70).Values(0), _lineStyle.LabelMode)
         _lineStyle.Option73 = CInt(MathHelper.ReadDouble(_sectionItems(73).Values(0)))
         _lineStyle.Option74 = CInt(NewLateBinding.LateGet(Nothing, GetType(Math), StringTable.GetString(180515), New Object() {_sectionItems(74).Values(0)}, Nothing, Nothing, Nothing))
         _lineStyle.Option149 = CInt(_sectionItems(149).Values(0))

@@ -16,7 +16,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
       Dim t As String = StringTable.GetString(201097)
       ' The group name is added only when there is more than one grouping level; d indexes both
       ' GroupingLabels and Group.
-      Dim ac As String = If(Me.Regression.NumGroupingLevels <= 1, "", StringTable.GetString(920663) & Me.GroupVarText & StringTable.GetString(567839) & ValueFormatter.CleanLabel(Me.Regression.GroupingLabels(d), False))
+      Dim ac As String = If(Me.Regression.NumGroupingLevels <= 1, "", StringTable.GetString(920663) & Me.GroupVarText & StringTable.GetString(567839) & ValueFormatter.Quote(Me.Regression.GroupingLabels(d), False))
       ReportPrinter.WriteSectionTitle(t & ac, 0, Document)
       ReportPrinter.ApplyTabStops(Rulers(2), Document)
       ReportPrinter.ApplyFormatting(Document, 1, 0)

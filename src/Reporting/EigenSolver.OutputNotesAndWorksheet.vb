@@ -208,7 +208,7 @@ Partial Module EigenSolver
         Next
 
         TStat.Decimals = Decimals
-        TStat.LevelText = ValueFormatter.FormatLevel(Cells(FormatRow).ParagraphValues(0), Decimals)
+        TStat.LevelText = ValueFormatter.GetFormat(Cells(FormatRow).ParagraphValues(0), Decimals)
 
         Select Case FactorCnt
             Case 1

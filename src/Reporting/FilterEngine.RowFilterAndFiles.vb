@@ -202,7 +202,7 @@ Public Sub ImportFilter(ByRef Filter1 As ImportModels.FilterType)
 				LoadFilterState(Filter1, EF)
 			Catch ex As Exception
 				Dim R As DialogResult
-				R = MessageBox.Show(StringTable.GetString(1345577) & ValueFormatter.GetFileOnly(.FileName, FALSE), StringTable.GetString(1345634), MessageBoxButtons.OK, MessageBoxIcon.Error)
+				R = MessageBox.Show(StringTable.GetString(1345577) & ValueFormatter.Quote(.FileName, FALSE), StringTable.GetString(1345634), MessageBoxButtons.OK, MessageBoxIcon.Error)
 			End Try
 		End If
 	End With
@@ -233,14 +233,14 @@ Public Sub ExportFilter(ByRef Filter1 As ImportModels.FilterType)
 				If EF.Open(FileHelper.FileMode.Output, .FileName, FALSE) Then
 					SaveFilterState(Filter1, EF)
 					Dim DR As DialogResult
-					DR = MessageBox.Show(StringTable.GetString(1345710) & ValueFormatter.GetFileOnly(.FileName, FALSE), StringTable.GetString(1345771), MessageBoxButtons.OK, MessageBoxIcon.Information)
+					DR = MessageBox.Show(StringTable.GetString(1345710) & ValueFormatter.Quote(.FileName, FALSE), StringTable.GetString(1345771), MessageBoxButtons.OK, MessageBoxIcon.Information)
 				Else
 					Dim DR As DialogResult
-					DR = MessageBox.Show(StringTable.GetString(1345796) & ValueFormatter.GetFileOnly(.FileName, FALSE) & StringTable.GetString(1345859), StringTable.GetString(1345920), MessageBoxButtons.OK, MessageBoxIcon.Error)
+					DR = MessageBox.Show(StringTable.GetString(1345796) & ValueFormatter.Quote(.FileName, FALSE) & StringTable.GetString(1345859), StringTable.GetString(1345920), MessageBoxButtons.OK, MessageBoxIcon.Error)
 				End If
 			Catch ex As Exception
 				Dim DR As DialogResult
-				DR = MessageBox.Show(StringTable.GetString(1345796) & ValueFormatter.GetFileOnly(.FileName, FALSE), StringTable.GetString(1345920), MessageBoxButtons.OK, MessageBoxIcon.Error)
+				DR = MessageBox.Show(StringTable.GetString(1345796) & ValueFormatter.Quote(.FileName, FALSE), StringTable.GetString(1345920), MessageBoxButtons.OK, MessageBoxIcon.Error)
 			End Try
 		End If
 	End With

@@ -175,17 +175,17 @@ Partial Friend NotInheritable Class FitReportWriter
         Dim I As Integer
 
         With d
-            .FmtY = ValueFormatter.LabelRealNo(Sections(97).ParagraphValues(0), .Dbl)
-            .FmtX = ValueFormatter.LabelRealNo(Sections(98).ParagraphValues(0), .Dbl)
-            .FmtB = ValueFormatter.LabelRealNo(Sections(99).ParagraphValues(0), .Dbl)
-            .FmtSb = ValueFormatter.LabelRealNo(Sections(100).ParagraphValues(0), .Dbl)
-            .FmtR2 = ValueFormatter.LabelRealNo(Sections(101).ParagraphValues(0), .Dbl)
-            .FmtTS = ValueFormatter.LabelRealNo(Sections(102).ParagraphValues(0), .Dbl)
-            .FmtCI = ValueFormatter.LabelRealNo(Sections(103).ParagraphValues(0), .Dbl)
-            .FmtSS = ValueFormatter.LabelRealNo(Sections(104).ParagraphValues(0), .Dbl)
-            .FmtLm = ValueFormatter.LabelRealNo(Sections(105).ParagraphValues(0), .Dbl)
-            .FmtPr = ValueFormatter.LabelRealNo(Sections(106).ParagraphValues(0), .Dbl)
-            .FmtPct = ValueFormatter.LabelRealNo(Sections(126).ParagraphValues(0), .Dbl)
+            .FmtY = ValueFormatter.GetFormat(Sections(97).ParagraphValues(0), .Dbl)
+            .FmtX = ValueFormatter.GetFormat(Sections(98).ParagraphValues(0), .Dbl)
+            .FmtB = ValueFormatter.GetFormat(Sections(99).ParagraphValues(0), .Dbl)
+            .FmtSb = ValueFormatter.GetFormat(Sections(100).ParagraphValues(0), .Dbl)
+            .FmtR2 = ValueFormatter.GetFormat(Sections(101).ParagraphValues(0), .Dbl)
+            .FmtTS = ValueFormatter.GetFormat(Sections(102).ParagraphValues(0), .Dbl)
+            .FmtCI = ValueFormatter.GetFormat(Sections(103).ParagraphValues(0), .Dbl)
+            .FmtSS = ValueFormatter.GetFormat(Sections(104).ParagraphValues(0), .Dbl)
+            .FmtLm = ValueFormatter.GetFormat(Sections(105).ParagraphValues(0), .Dbl)
+            .FmtPr = ValueFormatter.GetFormat(Sections(106).ParagraphValues(0), .Dbl)
+            .FmtPct = ValueFormatter.GetFormat(Sections(126).ParagraphValues(0), .Dbl)
             .VariableNames = Sections(52).ParagraphValues(0)
 
             .YVar = SpecParser.ReadFirstValue(1, Sections(1).ParagraphValues(0))

@@ -94,9 +94,9 @@ Partial Friend NotInheritable Class ImportForm
         MaxStep = 3
         Me.Text = StringTable.GetString(472674) & SourceFile.Name(3) & StringTable.GetString(327220)
 
-        Me.GB_DataPreview.LabelText = StringTable.GetString(472709) & ValueFormatter.CleanFileName(SourceFile.Name(6), False) & StringTable.GetString(472732)
+        Me.GB_DataPreview.LabelText = StringTable.GetString(472709) & ValueFormatter.Quote(SourceFile.Name(6), False) & StringTable.GetString(472732)
 
-        Me.HeadingPanel.LabelText = StringTable.GetString(472709) & ValueFormatter.CleanFileName(SourceFile.Name(6), False) & StringTable.GetString(472765)
+        Me.HeadingPanel.LabelText = StringTable.GetString(472709) & ValueFormatter.Quote(SourceFile.Name(6), False) & StringTable.GetString(472765)
 
         Select Case SourceFile.Type
             Case DataTypes._FileList.ASCII_Fixed, DataTypes._FileList.ASCII_Delimited

@@ -224,7 +224,7 @@ Module ModelBuilder
                 Else
                     ' In check mode this returns with errorText set and count holding the entries
                     ' parsed so far. Otherwise it raises error 33000 with that text.
-                    errorText = ValueFormatter.DescribeTerm(terms(termIndex), False) & StringTable.GetString(1169587)
+                    errorText = ValueFormatter.Quote(terms(termIndex), False) & StringTable.GetString(1169587)
                     If (checkOnly = True) Then
                         Return
                     End If

@@ -96,7 +96,7 @@ Namespace Reporting
 						' When an item has no column, LeaveOverlap returns the message in ErrorStr
 						' with V counting the factors so far. Otherwise error 33000 is raised with
 						' that message.
-						ErrorStr = ValueFormatter.ErrorText(ind(r), False) & StringTable.GetString(1169587)
+						ErrorStr = ValueFormatter.Quote(ind(r), False) & StringTable.GetString(1169587)
 						If LeaveOverlap Then Exit Sub
 						Err.Description = ErrorStr
 						Err.Raise(33000)
@@ -204,7 +204,7 @@ Namespace Reporting
 							Next cInterval
 						End If
 					Else
-						ErrorStr = ValueFormatter.ErrorText(ind(r), False) & StringTable.GetString(1169587)
+						ErrorStr = ValueFormatter.Quote(ind(r), False) & StringTable.GetString(1169587)
 						If LeaveOverlap Then Exit Sub
 						Err.Description = ErrorStr
 						Err.Raise(33000)

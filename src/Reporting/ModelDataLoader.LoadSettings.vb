@@ -84,7 +84,7 @@ Namespace Reporting
                 .intRowValues(11) = cells(91).Values(0)
                 .snglRowValues = New String(.NumRowValues) {}
                 For mm = 1 To .NumRowValues
-                    .snglRowValues(mm) = ValueFormatter.FormatLevel(.intRowValues(mm), .CovStructCutoffAbs)
+                    .snglRowValues(mm) = ValueFormatter.GetFormat(.intRowValues(mm), .CovStructCutoffAbs)
                 Next
                 .EstType = cells(13).Values(0)
                 ' Codes 0 to 3 are reversed (0 becomes 3, 3 becomes 0) and 4 stays 4. Any other

@@ -289,7 +289,7 @@ Namespace Reporting
             Dim CovType As String
             Dim Running As Integer
             For Running = 1 To PoolBase.NumCorr
-                PoolBase.PCTypeString(Running) = ValueFormatter.FormatLevel(PoolBase.PCType(Running), PoolBase.ForG)
+                PoolBase.PCTypeString(Running) = ValueFormatter.GetFormat(PoolBase.PCType(Running), PoolBase.ForG)
             Next Running
 
             PoolBase.StdStartN = CInt(Parms(13).Opts(0))

@@ -115,11 +115,11 @@ If SessionConfig.Rows = 1 Then
 Else
   SessionConfig.Rows = 2 'greater than 1
 End If
-SessionConfig.Path = ValueFormatter.FormatControlLabel( _
+SessionConfig.Path = ValueFormatter.GetFormat( _
      _axisSettings(84).Values(0), SessionConfig.Rows) 'colPlotControl1
-SessionConfig.Format = ValueFormatter.FormatControlLabel( _
+SessionConfig.Format = ValueFormatter.GetFormat( _
      _axisSettings(85).Values(0), SessionConfig.Rows) 'colPlotControl2
-SessionConfig.Pattern = ValueFormatter.FormatControlLabel( _
+SessionConfig.Pattern = ValueFormatter.GetFormat( _
      _axisSettings(86).Values(0), SessionConfig.Rows) 'colPlotControl3
 SessionConfig.Labels(1) = SessionConfig.Pattern 'switch direction
 SessionConfig.Labels(2) = SessionConfig.Pattern 'switch direction

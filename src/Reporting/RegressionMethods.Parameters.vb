@@ -37,17 +37,17 @@ Namespace Reporting
       End If
 
       'Number formats
-      d.FmtB = ValueFormatter.FormatLevel(e(78).ParagraphValues(0), d.Dbl)
-      d.FmtPr = ValueFormatter.FormatLevel(e(77).ParagraphValues(0), d.Dbl)
-      d.FmtSE = ValueFormatter.FormatLevel(e(79).ParagraphValues(0), d.Dbl)
-      d.FmtT = ValueFormatter.FormatLevel(e(80).ParagraphValues(0), d.Dbl)
-      d.FmtR2 = ValueFormatter.FormatLevel(e(81).ParagraphValues(0), d.Dbl)
-      d.FmtX = ValueFormatter.FormatLevel(e(82).ParagraphValues(0), d.Dbl)
-      d.FmtY = ValueFormatter.FormatLevel(e(83).ParagraphValues(0), d.Dbl)
-      d.FmtRes = ValueFormatter.FormatLevel(e(84).ParagraphValues(0), d.Dbl)
-      d.FmtStd = ValueFormatter.FormatLevel(e(85).ParagraphValues(0), d.Dbl)
-      d.FmtSS = ValueFormatter.FormatLevel(e(86).ParagraphValues(0), d.Dbl)
-      d.FmtMat = ValueFormatter.FormatLevel(e(87).ParagraphValues(0), d.Dbl)
+      d.FmtB = ValueFormatter.GetFormat(e(78).ParagraphValues(0), d.Dbl)
+      d.FmtPr = ValueFormatter.GetFormat(e(77).ParagraphValues(0), d.Dbl)
+      d.FmtSE = ValueFormatter.GetFormat(e(79).ParagraphValues(0), d.Dbl)
+      d.FmtT = ValueFormatter.GetFormat(e(80).ParagraphValues(0), d.Dbl)
+      d.FmtR2 = ValueFormatter.GetFormat(e(81).ParagraphValues(0), d.Dbl)
+      d.FmtX = ValueFormatter.GetFormat(e(82).ParagraphValues(0), d.Dbl)
+      d.FmtY = ValueFormatter.GetFormat(e(83).ParagraphValues(0), d.Dbl)
+      d.FmtRes = ValueFormatter.GetFormat(e(84).ParagraphValues(0), d.Dbl)
+      d.FmtStd = ValueFormatter.GetFormat(e(85).ParagraphValues(0), d.Dbl)
+      d.FmtSS = ValueFormatter.GetFormat(e(86).ParagraphValues(0), d.Dbl)
+      d.FmtMat = ValueFormatter.GetFormat(e(87).ParagraphValues(0), d.Dbl)
 
       'X values
       args = New Object() {e(91).ParagraphValues(0)}

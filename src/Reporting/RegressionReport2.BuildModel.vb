@@ -57,13 +57,13 @@ Partial Friend NotInheritable Class RegressionReport2
             Else
                 _zeroIndex = 2
             End If
-            .FmtCorr = ValueFormatter.FormatLevel(_optionItems(250).Value(0), _zeroIndex)
-            .FmtMean = ValueFormatter.FormatLevel(_optionItems(249).Value(0), _zeroIndex)
-            .FmtBeta = ValueFormatter.FormatLevel(_optionItems(251).Value(0), _zeroIndex)
-            .FmtT = ValueFormatter.FormatLevel(_optionItems(252).Value(0), _zeroIndex)
-            .FmtPr = ValueFormatter.FormatLevel(_optionItems(253).Value(0), _zeroIndex)
-            .FmtMS = ValueFormatter.FormatLevel(_optionItems(254).Value(0), _zeroIndex)
-            .FmtY = ValueFormatter.FormatLevel(_optionItems(259).Value(0), _zeroIndex)
+            .FmtCorr = ValueFormatter.GetFormat(_optionItems(250).Value(0), _zeroIndex)
+            .FmtMean = ValueFormatter.GetFormat(_optionItems(249).Value(0), _zeroIndex)
+            .FmtBeta = ValueFormatter.GetFormat(_optionItems(251).Value(0), _zeroIndex)
+            .FmtT = ValueFormatter.GetFormat(_optionItems(252).Value(0), _zeroIndex)
+            .FmtPr = ValueFormatter.GetFormat(_optionItems(253).Value(0), _zeroIndex)
+            .FmtMS = ValueFormatter.GetFormat(_optionItems(254).Value(0), _zeroIndex)
+            .FmtY = ValueFormatter.GetFormat(_optionItems(259).Value(0), _zeroIndex)
             With .Rob
                 .Active = 0
             End With

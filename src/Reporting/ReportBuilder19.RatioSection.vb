@@ -43,9 +43,9 @@ Namespace Reporting
             ' The level coding decides which category is named first in the ratio description.
             ' When Lvl(1) is 2, C(2) leads and C(1) follows; otherwise the order is reversed.
             If _analysisData.DataSet.df(1).Lvl(1) = 2 Then
-                solvingText = StringTable.GetString(961576) & _analysisData.DataSet.df(1).NameVars(1) & StringTable.GetString(231553) & ValueFormatter.Parens(CStr(_analysisData.DataSet.Cat(1).C(2)), False) & StringTable.GetString(961591) & _analysisData.DataSet.df(1).NameVars(1) & StringTable.GetString(231553) & ValueFormatter.Parens(CStr(_analysisData.DataSet.Cat(1).C(1)), False) & StringTable.GetString(36888)
+                solvingText = StringTable.GetString(961576) & _analysisData.DataSet.df(1).NameVars(1) & StringTable.GetString(231553) & ValueFormatter.Quote(CStr(_analysisData.DataSet.Cat(1).C(2)), False) & StringTable.GetString(961591) & _analysisData.DataSet.df(1).NameVars(1) & StringTable.GetString(231553) & ValueFormatter.Quote(CStr(_analysisData.DataSet.Cat(1).C(1)), False) & StringTable.GetString(36888)
             Else
-                solvingText = StringTable.GetString(961576) & _analysisData.DataSet.df(1).NameVars(1) & StringTable.GetString(231553) & ValueFormatter.Parens(CStr(_analysisData.DataSet.Cat(1).C(1)), False) & StringTable.GetString(961591) & _analysisData.DataSet.df(1).NameVars(1) & StringTable.GetString(231553) & ValueFormatter.Parens(CStr(_analysisData.DataSet.Cat(1).C(2)), False) & StringTable.GetString(36888)
+                solvingText = StringTable.GetString(961576) & _analysisData.DataSet.df(1).NameVars(1) & StringTable.GetString(231553) & ValueFormatter.Quote(CStr(_analysisData.DataSet.Cat(1).C(1)), False) & StringTable.GetString(961591) & _analysisData.DataSet.df(1).NameVars(1) & StringTable.GetString(231553) & ValueFormatter.Quote(CStr(_analysisData.DataSet.Cat(1).C(2)), False) & StringTable.GetString(36888)
             End If
 
             Select Case _tableRows

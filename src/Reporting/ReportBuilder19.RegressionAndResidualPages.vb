@@ -45,9 +45,9 @@ Namespace Reporting
 					_rowValues(3) = ValueFormatter.FormatValue(.ResidM0, _formatStrings(2))
 					' The absolute value is used so that residuals of equal size but opposite sign
 					' get the same magnitude. It is scaled against the largest value, MaxResidM0.
-					_rowValues(4) = ValueFormatter.FormatInRange(System.Math.Abs(.ResidM0), _analysisData.MaxResidM0, 15)
+					_rowValues(4) = ValueFormatter.FormatBar(System.Math.Abs(.ResidM0), _analysisData.MaxResidM0, 15)
 					_rowValues(5) = ValueFormatter.FormatValue(.ResidM, _formatStrings(2))
-					_rowValues(6) = ValueFormatter.FormatInRange(System.Math.Abs(.ResidM), _model.MaxResidM, 15)
+					_rowValues(6) = ValueFormatter.FormatBar(System.Math.Abs(.ResidM), _model.MaxResidM, 15)
 				End With
 
 				'********************* V A R I A B L E *********************************
@@ -121,13 +121,13 @@ Namespace Reporting
 					_rowValues(2) = ValueFormatter.FormatValue(.Time, _formatStrings(8))
 
 					_rowValues(3) = ValueFormatter.FormatValue(.ResidC, _formatStrings(2))
-					_rowValues(4) = ValueFormatter.FormatInRange(System.Math.Abs(.ResidC), _model.MaxResidC, 15)
+					_rowValues(4) = ValueFormatter.FormatBar(System.Math.Abs(.ResidC), _model.MaxResidC, 15)
 
 					_rowValues(5) = ValueFormatter.FormatValue(.ResidM, _formatStrings(2))
-					_rowValues(6) = ValueFormatter.FormatInRange(System.Math.Abs(.ResidM), _model.MaxResidM, 15)
+					_rowValues(6) = ValueFormatter.FormatBar(System.Math.Abs(.ResidM), _model.MaxResidM, 15)
 
 					_rowValues(7) = ValueFormatter.FormatValue(.ResidD, _formatStrings(2))
-					_rowValues(8) = ValueFormatter.FormatInRange(System.Math.Abs(.ResidD), _model.MaxResidD, 15)
+					_rowValues(8) = ValueFormatter.FormatBar(System.Math.Abs(.ResidD), _model.MaxResidD, 15)
 				End With
 
 				'********************* V A R I A B L E *********************************

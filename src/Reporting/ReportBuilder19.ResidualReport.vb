@@ -51,10 +51,10 @@ Namespace Reporting
                                 _rowValues(_columnIndex2) = ValueFormatter.FormatValue(.ResidS(_columnIndex), _formatStrings(7))
                                 ' The absolute residual is passed together with the model's
                                 ' maximum for the same covariate.
-                                _rowValues(_columnIndex2 + 1) = ValueFormatter.MaxStr(Math.Abs(.ResidS(_columnIndex)), _model.MaxResidS(_columnIndex), 15)
+                                _rowValues(_columnIndex2 + 1) = ValueFormatter.FormatBar(Math.Abs(.ResidS(_columnIndex)), _model.MaxResidS(_columnIndex), 15)
                             Else
                                 _rowValues(_columnIndex2) = ValueFormatter.FormatValue(.ResidSS(_columnIndex), _formatStrings(7))
-                                _rowValues(_columnIndex2 + 1) = ValueFormatter.MaxStr(Math.Abs(.ResidSS(_columnIndex)), _model.MaxResidSS(_columnIndex), 15)
+                                _rowValues(_columnIndex2 + 1) = ValueFormatter.FormatBar(Math.Abs(.ResidSS(_columnIndex)), _model.MaxResidSS(_columnIndex), 15)
                             End If
                         Next
                         _isCensored = 1

@@ -44,10 +44,10 @@ Partial Friend NotInheritable Class ReportBuilder23
                                 ValueFormatter.FormatValue(.ResidS(_columnIndex), _labels(7))
                             ' The absolute residual is formatted against the model's largest
                             ' residual for this predictor.
-                            _rowValues(_cellIndex + 1) = ValueFormatter.FormatWithRange(System.Math.Abs(.ResidS(_columnIndex)), _coxModel.MaxResidS(_columnIndex), 15)
+                            _rowValues(_cellIndex + 1) = ValueFormatter.FormatBar(System.Math.Abs(.ResidS(_columnIndex)), _coxModel.MaxResidS(_columnIndex), 15)
                         Else
                             _rowValues(_cellIndex) = ValueFormatter.FormatValue(.ResidSS(_columnIndex), _labels(7))
-                            _rowValues(_cellIndex + 1) = ValueFormatter.FormatWithRange(System.Math.Abs(.ResidSS(_columnIndex)), _coxModel.MaxResidSS(_columnIndex), 15)
+                            _rowValues(_cellIndex + 1) = ValueFormatter.FormatBar(System.Math.Abs(.ResidSS(_columnIndex)), _coxModel.MaxResidSS(_columnIndex), 15)
                         End If
                     Next _columnIndex
                     _hasCensorData = 1

@@ -48,9 +48,9 @@ Partial Friend NotInheritable Class ReportBuilder25
         _settings.TypeLabel1 = CStr(_formats(367).ParagraphValues(0))
         _settings.TypeLabel2 = CStr(_formats(368).ParagraphValues(0))
         _selectedSection = SpecParser.ReadFirstValue(1, _formats(1).ParagraphValues(0))
-        _formatFixed = ValueFormatter.FormatLevel(_formats(352).ParagraphValues(0), _showTotals)
-        _formatNumeric = ValueFormatter.FormatLevel(_formats(354).ParagraphValues(0), _showTotals)
-        _rulerName = ValueFormatter.FormatLevel(_formats(437).ParagraphValues(0), _showTotals)
+        _formatFixed = ValueFormatter.GetFormat(_formats(352).ParagraphValues(0), _showTotals)
+        _formatNumeric = ValueFormatter.GetFormat(_formats(354).ParagraphValues(0), _showTotals)
+        _rulerName = ValueFormatter.GetFormat(_formats(437).ParagraphValues(0), _showTotals)
 
         _coefficient = CDbl(_formats(351).ParagraphValues(0))
         ' The stored value is a percentage. Example: 95 becomes 0.95, and criterion types 4 and 7

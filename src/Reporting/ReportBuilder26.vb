@@ -153,12 +153,12 @@ Partial Friend NotInheritable Class ReportBuilder26
 
 
         'Titles
-        _numberFormat = ValueFormatter.FormatTitle(_plotSeries(21).ParagraphValues(0), _sectionCount)    '25 Char main title
-        _percentFormat = ValueFormatter.FormatTitle(_plotSeries(22).ParagraphValues(0), _sectionCount)    '25 Char x-axis
-        _decimalFormat = ValueFormatter.FormatTitle(_plotSeries(23).ParagraphValues(0), _sectionCount)    '25 Char y-axis
-        _rangeFormat = ValueFormatter.FormatTitle(_plotSeries(24).ParagraphValues(0), _sectionCount)    '25 Char second y-axis
-        _modeFormat = ValueFormatter.FormatTitle(_plotSeries(25).ParagraphValues(0), _sectionCount)    '25 Char x-axis2
-        _percentageFormat = ValueFormatter.FormatTitle(_plotSeries(26).ParagraphValues(0), _sectionCount)    '25 Char z-axis
+        _numberFormat = ValueFormatter.GetFormat(_plotSeries(21).ParagraphValues(0), _sectionCount)    '25 Char main title
+        _percentFormat = ValueFormatter.GetFormat(_plotSeries(22).ParagraphValues(0), _sectionCount)    '25 Char x-axis
+        _decimalFormat = ValueFormatter.GetFormat(_plotSeries(23).ParagraphValues(0), _sectionCount)    '25 Char y-axis
+        _rangeFormat = ValueFormatter.GetFormat(_plotSeries(24).ParagraphValues(0), _sectionCount)    '25 Char second y-axis
+        _modeFormat = ValueFormatter.GetFormat(_plotSeries(25).ParagraphValues(0), _sectionCount)    '25 Char x-axis2
+        _percentageFormat = ValueFormatter.GetFormat(_plotSeries(26).ParagraphValues(0), _sectionCount)    '25 Char z-axis
 
 
         _borderWidth = _plotSeries(30).ParagraphValues(0) ' Ruler above?

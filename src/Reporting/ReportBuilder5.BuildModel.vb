@@ -38,7 +38,7 @@ Namespace Reporting
                 End Select
                 ReDim .Fmt(14), .FmtV(14)
                 For k = 1 To 14
-                    .Fmt(k) = ValueFormatter.FormatLevel(cells(formatCells(k)).Values(0), If(cells(211).Values(0) = 1, 0, 2))
+                    .Fmt(k) = ValueFormatter.GetFormat(cells(formatCells(k)).Values(0), If(cells(211).Values(0) = 1, 0, 2))
                     .FmtV(k) = CInt(Val(cells(formatCells(k)).Values(0)))
                 Next
 

@@ -66,13 +66,13 @@ Partial Friend NotInheritable Class ReportBuilder6
             _defaultIndex = 2
         End If
         With _regressionModel
-            .FmtCorr = ValueFormatter.FormatLevel(_dataBlocks(250).Values(0), _defaultIndex)
-            .FmtMean = ValueFormatter.FormatLevel(_dataBlocks(249).Values(0), _defaultIndex)
-            .FmtBeta = ValueFormatter.FormatLevel(_dataBlocks(251).Values(0), _defaultIndex)
-            .FmtT = ValueFormatter.FormatLevel(_dataBlocks(252).Values(0), _defaultIndex)
-            .FmtPr = ValueFormatter.FormatLevel(_dataBlocks(253).Values(0), _defaultIndex)
-            .FmtMS = ValueFormatter.FormatLevel(_dataBlocks(254).Values(0), _defaultIndex)
-            .FmtY = ValueFormatter.FormatLevel(_dataBlocks(259).Values(0), _defaultIndex)
+            .FmtCorr = ValueFormatter.GetFormat(_dataBlocks(250).Values(0), _defaultIndex)
+            .FmtMean = ValueFormatter.GetFormat(_dataBlocks(249).Values(0), _defaultIndex)
+            .FmtBeta = ValueFormatter.GetFormat(_dataBlocks(251).Values(0), _defaultIndex)
+            .FmtT = ValueFormatter.GetFormat(_dataBlocks(252).Values(0), _defaultIndex)
+            .FmtPr = ValueFormatter.GetFormat(_dataBlocks(253).Values(0), _defaultIndex)
+            .FmtMS = ValueFormatter.GetFormat(_dataBlocks(254).Values(0), _defaultIndex)
+            .FmtY = ValueFormatter.GetFormat(_dataBlocks(259).Values(0), _defaultIndex)
         End With
 
         'Robust Estimation Options

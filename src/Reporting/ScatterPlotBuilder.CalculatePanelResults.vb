@@ -78,13 +78,13 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
             Offset2 = 2
         End If
 
-        FileName = ValueFormatter.GetOptionText(GridCells(19).ParagraphValues(0), Offset2)
+        FileName = ValueFormatter.GetFormat(GridCells(19).ParagraphValues(0), Offset2)
 
-        VariableName = ValueFormatter.GetOptionText(GridCells(20).ParagraphValues(0), Offset2)
+        VariableName = ValueFormatter.GetFormat(GridCells(20).ParagraphValues(0), Offset2)
 
-        FirstLabel = ValueFormatter.GetOptionText(GridCells(21).ParagraphValues(0), Offset2)
+        FirstLabel = ValueFormatter.GetFormat(GridCells(21).ParagraphValues(0), Offset2)
 
-        GroupName = ValueFormatter.GetOptionText(GridCells(22).ParagraphValues(0), Offset2)
+        GroupName = ValueFormatter.GetFormat(GridCells(22).ParagraphValues(0), Offset2)
 
         If IsNumeric(GridCells(6).ParagraphValues(0)) Then
             Tolerance = MathHelper.ReadDouble(GridCells(6).ParagraphValues(0))

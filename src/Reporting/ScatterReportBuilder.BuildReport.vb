@@ -56,9 +56,9 @@ Namespace Reporting
             ChartDataSource.VarToAdd = ItemTypes(368).Values(0)
 
             CurrentSectionIndex = SpecParser.ReadFirstValue(1, ItemTypes(1).Values(0))
-            ValueFormat = ValueFormatter.FormatLevel(ItemTypes(352).Values(0), PaddingWidth)
+            ValueFormat = ValueFormatter.GetFormat(ItemTypes(352).Values(0), PaddingWidth)
 
-            NumberFormat = ValueFormatter.FormatLevel(ItemTypes(354).Values(0), PaddingWidth)
+            NumberFormat = ValueFormatter.GetFormat(ItemTypes(354).Values(0), PaddingWidth)
 
             TrendValue = ItemTypes(351).Values(0)
 

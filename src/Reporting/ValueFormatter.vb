@@ -37,10 +37,6 @@ Partial Module ValueFormatter
         Return ReportTypes.NumberFormatFor(CStr(If(setting, "")))
     End Function
 
-    Function FormatLevel(ByVal setting As Object, ByVal precision As Integer) As String
-        Return GetFormat(setting, precision)
-    End Function
-
     Function FormatSetting(ByVal setting As Object, ByVal precision As Integer) As String
         Return GetFormat(setting, precision)
     End Function
@@ -50,14 +46,6 @@ Partial Module ValueFormatter
     End Function
 
     Function GetNumberFormat(ByVal setting As Object, ByVal precision As Integer) As String
-        Return GetFormat(setting, precision)
-    End Function
-
-    Function LabelRealNo(ByVal setting As Object, ByVal precision As Integer) As String
-        Return GetFormat(setting, precision)
-    End Function
-
-    Function StringPrecision2(ByVal setting As Object, ByVal precision As Integer) As String
         Return GetFormat(setting, precision)
     End Function
 
@@ -78,42 +66,6 @@ Partial Module ValueFormatter
     End Function
 
     Function FormatCode(ByVal setting As Object, ByVal precision As Integer) As String
-        Return GetFormat(setting, precision)
-    End Function
-
-    Function FormatTitle(ByVal setting As Object, ByVal precision As Integer) As String
-        Return GetFormat(setting, precision)
-    End Function
-
-    Function GetText(ByVal setting As Object, ByVal precision As Integer) As String
-        Return GetFormat(setting, precision)
-    End Function
-
-    Function VariableLabel(ByVal setting As Object, ByVal precision As Integer) As String
-        Return GetFormat(setting, precision)
-    End Function
-
-    Function GetVariableLabel(ByVal setting As Object, ByVal precision As Integer) As String
-        Return GetFormat(setting, precision)
-    End Function
-
-    Function GetColumnName(ByVal setting As Object, ByVal precision As Integer) As String
-        Return GetFormat(setting, precision)
-    End Function
-
-    Function GetVarName(ByVal setting As Object, ByVal precision As Integer) As String
-        Return GetFormat(setting, precision)
-    End Function
-
-    Function GetOptionText(ByVal setting As Object, ByVal precision As Integer) As String
-        Return GetFormat(setting, precision)
-    End Function
-
-    Function FormatControlLabel(ByVal setting As Object, ByVal precision As Integer) As String
-        Return GetFormat(setting, precision)
-    End Function
-
-    Function BuildFileName(ByVal setting As Object, ByVal precision As Integer) As String
         Return GetFormat(setting, precision)
     End Function
 
@@ -147,10 +99,6 @@ Partial Module ValueFormatter
         Return FormatNumber(limit, value, format)
     End Function
 
-    Function FormatWithSpacing(ByVal limit As Double, ByVal value As Double, ByVal format As String) As String
-        Return FormatNumber(limit, value, format)
-    End Function
-
     ''' <summary>
     ''' A bar of asterisks for a size (an absolute residual): width long for the largest size in
     ''' range (the larger of |Min| and |Max|) and in proportion below it.
@@ -159,22 +107,6 @@ Partial Module ValueFormatter
         Dim largest As Double = Math.Max(Math.Abs(range.Min), Math.Abs(range.Max))
         If largest <= 0 OrElse value = -1.7E+308 Then Return ""
         Return New String("*"c, CInt(Math.Max(0, Math.Min(width, Math.Round(width * value / largest)))))
-    End Function
-
-    Function RangeFlag(ByVal value As Double, ByRef range As CategoryModels.MinMaxType, ByVal width As Integer) As String
-        Return FormatBar(value, range, width)
-    End Function
-
-    Function FormatInRange(ByVal value As Double, ByRef range As CategoryModels.MinMaxType, ByVal width As Integer) As String
-        Return FormatBar(value, range, width)
-    End Function
-
-    Function FormatWithRange(ByVal value As Double, ByRef range As CategoryModels.MinMaxType, ByVal width As Integer) As String
-        Return FormatBar(value, range, width)
-    End Function
-
-    Function MaxStr(ByVal value As Double, ByRef range As CategoryModels.MinMaxType, ByVal width As Integer) As String
-        Return FormatBar(value, range, width)
     End Function
 
     Function FormatMagnitude(ByVal value As Double, ByRef range As CategoryModels.MinMaxType, ByVal width As Integer) As String
@@ -216,26 +148,6 @@ Partial Module ValueFormatter
         Return Quote(text, singleQuotes)
     End Function
 
-    Function GetFileOnly(ByVal text As String, ByVal singleQuotes As Boolean) As String
-        Return Quote(text, singleQuotes)
-    End Function
-
-    Function CleanFileName(ByVal text As String, ByVal singleQuotes As Boolean) As String
-        Return Quote(text, singleQuotes)
-    End Function
-
-    Function DescribeTerm(ByVal text As String, ByVal singleQuotes As Boolean) As String
-        Return Quote(text, singleQuotes)
-    End Function
-
-    Function ErrorText(ByVal text As String, ByVal singleQuotes As Boolean) As String
-        Return Quote(text, singleQuotes)
-    End Function
-
-    Function FormatNotes(ByVal text As String, ByVal singleQuotes As Boolean) As String
-        Return Quote(text, singleQuotes)
-    End Function
-
     Function FormatMessage(ByVal text As String, ByVal singleQuotes As Boolean) As String
         Return Quote(text, singleQuotes)
     End Function
@@ -248,10 +160,6 @@ Partial Module ValueFormatter
         Return Quote(text, singleQuotes)
     End Function
 
-    Function FormatPercent(ByVal text As String, ByVal singleQuotes As Boolean) As String
-        Return Quote(text, singleQuotes)
-    End Function
-
     Function FormatNumberText(ByVal text As String, ByVal singleQuotes As Boolean) As String
         Return Quote(text, singleQuotes)
     End Function
@@ -260,15 +168,7 @@ Partial Module ValueFormatter
         Return Quote(text, singleQuotes)
     End Function
 
-    Function Parens(ByVal text As String, ByVal singleQuotes As Boolean) As String
-        Return Quote(text, singleQuotes)
-    End Function
-
-    Function CleanLabel(ByVal text As String, ByVal singleQuotes As Boolean) As String
-        Return Quote(text, singleQuotes)
-    End Function
-
-    Function FmtImg(ByVal value As Double, ByVal singleQuotes As Boolean) As String
+    Function QuoteNumber(ByVal value As Double, ByVal singleQuotes As Boolean) As String
         Return Quote(FormatValue(value), singleQuotes)
     End Function
 
