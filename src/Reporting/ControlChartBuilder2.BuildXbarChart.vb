@@ -10,7 +10,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
     Friend Sub BuildXbarChart(ByRef procedureId As Integer, ByRef cellRecords As ReportTypes.CellRecord(), ByRef panel As FENBEFEN.PanelFrm)
         Items = cellRecords
         _panel = panel
-        FitArrayHelper.ClearArray(ScatterInput)
+        FitArrayHelper.ResetInput(ScatterInput)
         ReportPrinter.InitializeRuler(HeadingInfo.TitleRuler)
         XbarLimitCalculator.ClearParms(_chartParams)
         ReDim Tags(6)

@@ -22,10 +22,6 @@ Module FitArrayHelper
         ResetInput(input)
     End Sub
 
-    Sub ClearArray(ByRef input As ReportTypes.ScatPlotInType)
-        ResetInput(input)
-    End Sub
-
     Sub ClearInput(ByRef input As ReportTypes.ScatPlotInType)
         ResetInput(input)
     End Sub
@@ -62,10 +58,6 @@ Module FitArrayHelper
         ResetInput(input)
     End Sub
 
-    Sub PrepareSummary(ByRef input As ReportTypes.ScatPlotInType)
-        ResetInput(input)
-    End Sub
-
     Sub ResetData(ByRef input As ReportTypes.ScatPlotInType)
         ResetInput(input)
     End Sub
@@ -91,10 +83,6 @@ Module FitArrayHelper
     End Sub
 
     Sub ResetSpec(ByRef input As ReportTypes.ScatPlotInType)
-        ResetInput(input)
-    End Sub
-
-    Sub ClearArray(ByRef input As FitModels.FitInSpType)
         ResetInput(input)
     End Sub
 

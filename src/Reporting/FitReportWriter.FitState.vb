@@ -25,7 +25,7 @@ Namespace Reporting
             ReDim d.FPT.Xtrans(99)
             ReDim d.FPT.Xtransnos(99)
             ReDim d.FPT.Ytrans(99)
-            FitArrayHelper.ClearArray(d.FPT.InSp)
+            FitArrayHelper.ResetInput(d.FPT.InSp)
             d.FPT.NumPlots = 0
             ' NumPlots is 0 here, so WmfName gets a single element at index 0.
             ReDim d.WmfName(d.FPT.NumPlots)

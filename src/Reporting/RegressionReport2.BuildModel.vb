@@ -8,8 +8,8 @@ Partial Friend NotInheritable Class RegressionReport2
         _optionItems = options
         _panelForm = panel
         ReportPrinter.InitializeRuler(_printTarget.TitleRuler)
-        FitArrayHelper.ClearArray(_scatterInputB)
-        FitArrayHelper.ClearArray(_scatterInputA)
+        FitArrayHelper.ResetInput(_scatterInputB)
+        FitArrayHelper.ResetInput(_scatterInputA)
         ReDim _sectionList(1)
         FitArrayHelper.ResizeArray(3, _scatterPlots)
         ReDim _headerTexts(4)

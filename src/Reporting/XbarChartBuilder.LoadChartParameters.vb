@@ -13,7 +13,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
     ''' </summary>
     Friend Sub LoadChartParameters(ByRef procNumber As Integer, ByRef paramRows() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
         _annotationItems = paramRows : _panelForm = panel
-        Call FitArrayHelper.PrepareSummary(_scatPlotIn)
+        Call FitArrayHelper.ResetInput(_scatPlotIn)
         Call ReportPrinter.InitializeRuler(_heType.TitleRuler)
         Call XbarLimitCalculator.InitializeParameters(_chartParams)
         _rawValues = New Object(6) {}
