@@ -62,10 +62,10 @@ Partial Friend NotInheritable Class ReportBuilder25
         ' The loop runs from 0 through RuleCount inclusive, so _columnOrder, RuleNames and
         ' _headers each need RuleCount + 1 entries. Only entries whose _columnOrder value is 1 are
         ' printed.
-        For _fillIndex = 0 To _settings.RuleCount
+        For _fillIndex = 0 To _settings.MaxGroup
             If _columnOrder(_fillIndex) = 1 Then
                 If _sectionOpen = 0 Then
-                    ReportSettings.PageLayout.OutputWidth = 3 + _settings.RuleCount
+                    ReportSettings.PageLayout.OutputWidth = 3 + _settings.MaxGroup
                     _cell.TitleRuler = _rulers(1)
                     ReportPrinter.WriteTitleBlock(_cell)
                     ReportPrinter.ApplyTabStops(_rulers(1), _cell)
@@ -80,7 +80,7 @@ Partial Friend NotInheritable Class ReportBuilder25
                     ReportPrinter.ApplyFormatting(_cell, 0, 0)
                     _sectionOpen = 1
                 End If
-                ReportPrinter.WriteCells(_settings.RuleNames(_fillIndex), 0, _headers(_fillIndex), 0, _cell)
+                ReportPrinter.WriteCells(_settings.GroupNames(_fillIndex), 0, _headers(_fillIndex), 0, _cell)
                 If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit Then
                     ReportSettings.PageLayout.CurrentPage = 1
                     _sectionOpen = 0

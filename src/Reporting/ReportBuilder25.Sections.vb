@@ -178,21 +178,21 @@ Partial Friend NotInheritable Class ReportBuilder25
 
             ' A column index of zero or below means that column is not written.
             If _startIndex > 0 Then
-                CellWriter.AddWeighted(_minDeviation, Math.Abs(_settings.Weights(_sectionIndex)), _startIndex)
+                CellWriter.AddWeighted(_minDeviation, Math.Abs(_settings.RowList(_sectionIndex)), _startIndex)
             End If
 
             If _endIndex > 0 Then
-                CellWriter.AddWeighted(_maxDeviation, Math.Abs(_settings.Weights(_sectionIndex)), _endIndex)
+                CellWriter.AddWeighted(_maxDeviation, Math.Abs(_settings.RowList(_sectionIndex)), _endIndex)
             End If
 
             If _iterationLimit > 0 Then
                 ' Either limit equal to -1.7E+308 leaves the ratio cell blank instead of dividing
                 ' by it.
                 If (_minDeviation = -1.7E+308) Or (_maxDeviation = -1.7E+308) Or (_minDeviation + _maxDeviation = 0) Then
-                    CellWriter.RsetCell("", Math.Abs(_settings.Weights(_sectionIndex)), _iterationLimit)
+                    CellWriter.RsetCell("", Math.Abs(_settings.RowList(_sectionIndex)), _iterationLimit)
                 Else
                     ' Ratio is upper over the sum, e.g. lower 2 and upper 6 give 6 / 8 = 0.75.
-                    CellWriter.AddWeighted(_maxDeviation / (_minDeviation + _maxDeviation), Math.Abs(_settings.Weights(_sectionIndex)), _iterationLimit)
+                    CellWriter.AddWeighted(_maxDeviation / (_minDeviation + _maxDeviation), Math.Abs(_settings.RowList(_sectionIndex)), _iterationLimit)
                 End If
             End If
 

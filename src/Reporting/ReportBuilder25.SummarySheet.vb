@@ -26,10 +26,10 @@ Partial Friend NotInheritable Class ReportBuilder25
         Call ReportPrinter.WriteCells(StringTable.GetString(485590), 0, StringTable.GetString(340963), 0, _cell)
         Call ReportPrinter.ApplyFormatting(_cell, 0, 0)
 
-        Call ReportPrinter.WriteCells(StringTable.GetString(755495), 0, ReportSettings.Columns(_selectedSection) & StringTable.GetString(567839) & _settings.PositionUnitText, 0, _cell)
-        Call ReportPrinter.WriteCells(StringTable.GetString(1078469), 0, _settings.WeightType & StringTable.GetString(49370) & _settings.ItemType & StringTable.GetString(36888), 0, _cell)
+        Call ReportPrinter.WriteCells(StringTable.GetString(755495), 0, ReportSettings.Columns(_selectedSection) & StringTable.GetString(567839) & _settings.GroupList, 0, _cell)
+        Call ReportPrinter.WriteCells(StringTable.GetString(1078469), 0, _settings.CriterionLabel & StringTable.GetString(49370) & _settings.CriterionShort & StringTable.GetString(36888), 0, _cell)
 
-        Call ReportPrinter.WriteCells(StringTable.GetString(1078504) & _settings.ItemType, 0, ValueFormatter.FormatValue(_settings.DeviationValue, _formatFixed), _showTotals, _cell)
+        Call ReportPrinter.WriteCells(StringTable.GetString(1078504) & _settings.CriterionShort, 0, ValueFormatter.FormatValue(_settings.SelectedValue, _formatFixed), _showTotals, _cell)
         Call ReportPrinter.WriteCells(StringTable.GetString(1080348), 0, _settings.StandardDeviation, _showTotals, _cell)
 
 
@@ -47,8 +47,8 @@ Partial Friend NotInheritable Class ReportBuilder25
         ' Subtraction binds tighter than &, so SumCount - 1 is computed before joining. With
         ' SumCount = 12 the line shows 12 and 11.
         Call ReportPrinter.WriteCells(StringTable.GetString(1080411), 0, _settings.SumCount & StringTable.GetString(1080456) & _settings.SumCount - 1 & StringTable.GetString(1080515), 0, _cell)
-        Call ReportPrinter.WriteCells(StringTable.GetString(1079042), 0, _settings.TransectCorrection, 0, _cell)
-        Call ReportPrinter.WriteCells(StringTable.GetString(1080564), 0, _settings.VelocityCorrection, 0, _cell)
+        Call ReportPrinter.WriteCells(StringTable.GetString(1079042), 0, _settings.RowCount, 0, _cell)
+        Call ReportPrinter.WriteCells(StringTable.GetString(1080564), 0, _settings.TermCount, 0, _cell)
         Call ReportPrinter.WriteCells(StringTable.GetString(1080613), 0, _settings.FactorCount, 0, _cell)
         Call ReportPrinter.WriteCells(StringTable.GetString(1080676), 0, _settings.ValueCount, 0, _cell)
         Call ReportPrinter.WriteBlankLine(_cell)
@@ -138,12 +138,12 @@ Partial Friend NotInheritable Class ReportBuilder25
                 Call ReportPrinter.ApplyFormatting(_cell, 1, 1)
                 Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1077991), 0, _cell)
                 Call ReportPrinter.ApplyFormatting(_cell, 0, 0)
-                Call ReportPrinter.WriteCells(StringTable.GetString(1080824) & _settings.InputUnit & StringTable.GetString(49370) & _settings.ItemType & StringTable.GetString(36888), 0, _cell)
+                Call ReportPrinter.WriteCells(StringTable.GetString(1080824) & _settings.CriterionTitle & StringTable.GetString(49370) & _settings.CriterionShort & StringTable.GetString(36888), 0, _cell)
                 Call ReportPrinter.ApplyFormatting(_cell, 1, 1)
                 Call ReportPrinter.WriteBlankLine(_cell)
                 Call ReportPrinter.ApplyTabStops(_rulers(4), _cell)
                 Call ReportPrinter.WriteCells(StringTable.GetString(808574), 0, StringTable.GetString(928048), 0, _cell)
-                Call ReportPrinter.WriteCells(StringTable.GetString(131302), 0, _settings.ItemType, 0, _cell)
+                Call ReportPrinter.WriteCells(StringTable.GetString(131302), 0, _settings.CriterionShort, 0, _cell)
                 Call ReportPrinter.ApplyFormatting(_cell, 0, 0)
                 _sectionOpen = 1
             End If

@@ -470,7 +470,7 @@ Namespace Reporting
             ' A non-empty ErrorIndex after fitting stops the report before any prediction.
             Call ParameterOptimizer.FitParameters(ChartDataSource, Panel, ValueMatrix, ColumnValues, ColumnNames, RowLabelA)
 
-            If Len(ChartDataSource.ErrorIndex) > 0 Then GoTo lEnd
+            If Len(ChartDataSource.ErrorMessage) > 0 Then GoTo lEnd
             ' CovType 0 takes the final value straight from ColumnValues. Every other type runs
             ' the annealing search.
             If ChartDataSource.CovType > 0 Then

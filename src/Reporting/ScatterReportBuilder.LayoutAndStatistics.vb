@@ -55,7 +55,7 @@ Partial Friend NotInheritable Class ScatterReportBuilder
 
                 ReportPrinter.ApplyTabStops(Rulers(4), HeadingSection)
                 ReportPrinter.WriteCells((StringTable.GetString(908445)), 0, (StringTable.GetString(1078072)), 0, HeadingSection)
-                ReportPrinter.WriteCells((StringTable.GetString(808514)), 0, (StringTable.GetString(37189) & ChartDataSource.UnitLabel & StringTable.GetString(36888)), 0, HeadingSection)
+                ReportPrinter.WriteCells((StringTable.GetString(808514)), 0, (StringTable.GetString(37189) & ChartDataSource.CriterionShort & StringTable.GetString(36888)), 0, HeadingSection)
                 ReportPrinter.ApplyFormatting(HeadingSection, 0, 0)
 
                 RulerPending = 1
@@ -145,21 +145,21 @@ Partial Friend NotInheritable Class ScatterReportBuilder
 
             ' A column index of zero or below means that column is not written.
             If GroupSize > 0 Then
-                CellWriter.AddWeighted(LowerLimit, Math.Abs(ChartDataSource.Weights(SectionIndex)), GroupSize)
+                CellWriter.AddWeighted(LowerLimit, Math.Abs(ChartDataSource.RowList(SectionIndex)), GroupSize)
             End If
 
             If ErrorCode > 0 Then
-                CellWriter.AddWeighted(UpperLimit, Math.Abs(ChartDataSource.Weights(SectionIndex)), ErrorCode)
+                CellWriter.AddWeighted(UpperLimit, Math.Abs(ChartDataSource.RowList(SectionIndex)), ErrorCode)
             End If
 
             If LastColumn > 0 Then
                 ' Either limit equal to -1.7E+308 leaves the ratio cell blank instead of dividing
                 ' by it.
                 If (LowerLimit = -1.7E+308) Or (UpperLimit = -1.7E+308) Or (LowerLimit + UpperLimit = 0) Then
-                    CellWriter.RsetCell("", Math.Abs(ChartDataSource.Weights(SectionIndex)), LastColumn)
+                    CellWriter.RsetCell("", Math.Abs(ChartDataSource.RowList(SectionIndex)), LastColumn)
                 Else
                     ' Ratio is upper over the sum, e.g. lower 2 and upper 6 give 6 / 8 = 0.75.
-                    CellWriter.AddWeighted(UpperLimit / (LowerLimit + UpperLimit), Math.Abs(ChartDataSource.Weights(SectionIndex)), LastColumn)
+                    CellWriter.AddWeighted(UpperLimit / (LowerLimit + UpperLimit), Math.Abs(ChartDataSource.RowList(SectionIndex)), LastColumn)
                 End If
             End If
 

@@ -200,9 +200,9 @@ Partial Friend NotInheritable Class ScatterReportBuilder
 
         Call ReportPrinter.WriteCells(StringTable.GetString(584088), 0, ReportSettings.Columns(CurrentSectionIndex) & StringTable.GetString(231553) & ChartDataSource.VariableName, 0, HeadingSection)
 
-        Call ReportPrinter.WriteCells(StringTable.GetString(1078469), 0, ChartDataSource.LabelText & StringTable.GetString(49370) & ChartDataSource.UnitText & StringTable.GetString(36888), 0, HeadingSection)
+        Call ReportPrinter.WriteCells(StringTable.GetString(1078469), 0, ChartDataSource.LabelText & StringTable.GetString(49370) & ChartDataSource.CriterionShort & StringTable.GetString(36888), 0, HeadingSection)
 
-        Call ReportPrinter.WriteCells(StringTable.GetString(1078504) & ChartDataSource.UnitText, 0, ValueFormatter.FormatValue(ChartDataSource.ScaleValue, ValueFormat), PaddingWidth, HeadingSection)
+        Call ReportPrinter.WriteCells(StringTable.GetString(1078504) & ChartDataSource.CriterionShort, 0, ValueFormatter.FormatValue(ChartDataSource.SelectedValue, ValueFormat), PaddingWidth, HeadingSection)
 
         Call ReportPrinter.WriteCells(StringTable.GetString(1078535), 0, ChartDataSource.LimitValue, PaddingWidth, HeadingSection)
 
@@ -224,10 +224,10 @@ Partial Friend NotInheritable Class ScatterReportBuilder
 
         Call ReportPrinter.WriteCells(StringTable.GetString(1078993), 0, ChartDataSource.ReferenceIndex, 0, HeadingSection)
 
-        Call ReportPrinter.WriteCells(StringTable.GetString(1079042), 0, ChartDataSource.DetailValue1, 0, HeadingSection)
-        Call ReportPrinter.WriteCells(StringTable.GetString(1079101), 0, ChartDataSource.DetailValue2, 0, HeadingSection)
-        Call ReportPrinter.WriteCells(StringTable.GetString(1079140), 0, ChartDataSource.DetailValue3, 0, HeadingSection)
-        Call ReportPrinter.WriteCells(StringTable.GetString(1079191), 0, ChartDataSource.DetailValue4, 0, HeadingSection)
+        Call ReportPrinter.WriteCells(StringTable.GetString(1079042), 0, ChartDataSource.RowCount, 0, HeadingSection)
+        Call ReportPrinter.WriteCells(StringTable.GetString(1079101), 0, ChartDataSource.TermCount, 0, HeadingSection)
+        Call ReportPrinter.WriteCells(StringTable.GetString(1079140), 0, ChartDataSource.FactorCount, 0, HeadingSection)
+        Call ReportPrinter.WriteCells(StringTable.GetString(1079191), 0, ChartDataSource.ValueCount, 0, HeadingSection)
 
 
         Call ReportPrinter.WriteBlankLine(HeadingSection)

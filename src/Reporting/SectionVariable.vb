@@ -955,57 +955,9 @@ Partial Friend NotInheritable Class SectionVariable
 
         ' The names the reports read the results under.
 
-        Public ReadOnly Property DetailValue1 As Integer
-            Get
-                Return RowCount
-            End Get
-        End Property
-
-        Public ReadOnly Property DetailValue2 As Integer
-            Get
-                Return TermCount
-            End Get
-        End Property
-
-        Public ReadOnly Property DetailValue3 As Integer
-            Get
-                Return FactorCount
-            End Get
-        End Property
-
-        Public ReadOnly Property DetailValue4 As Integer
-            Get
-                Return ValueCount
-            End Get
-        End Property
-
-        Public ReadOnly Property DeviationValue As Double
-            Get
-                Return SelectedValue
-            End Get
-        End Property
-
-        Public ReadOnly Property ErrorIndex As String
-            Get
-                Return ErrorMessage
-            End Get
-        End Property
-
         Public ReadOnly Property FinalIndex As Integer
             Get
                 Return SelectedIndex
-            End Get
-        End Property
-
-        Public ReadOnly Property InputUnit As String
-            Get
-                Return CriterionTitle
-            End Get
-        End Property
-
-        Public ReadOnly Property ItemType As String
-            Get
-                Return CriterionShort
             End Get
         End Property
 
@@ -1045,12 +997,6 @@ Partial Friend NotInheritable Class SectionVariable
             End Get
         End Property
 
-        Public ReadOnly Property PositionUnitText As String
-            Get
-                Return GroupList
-            End Get
-        End Property
-
         Public ReadOnly Property ReferenceIndex As Integer
             Get
                 Return BetaCount
@@ -1060,24 +1006,6 @@ Partial Friend NotInheritable Class SectionVariable
         Public ReadOnly Property ResponseName As String
             Get
                 Return GroupList
-            End Get
-        End Property
-
-        Public ReadOnly Property RuleCount As Integer
-            Get
-                Return MaxGroup
-            End Get
-        End Property
-
-        Public ReadOnly Property RuleNames As String()
-            Get
-                Return GroupNames
-            End Get
-        End Property
-
-        Public ReadOnly Property ScaleValue As Double
-            Get
-                Return SelectedValue
             End Get
         End Property
 
@@ -1099,24 +1027,6 @@ Partial Friend NotInheritable Class SectionVariable
             End Get
         End Property
 
-        Public ReadOnly Property TransectCorrection As Integer
-            Get
-                Return RowCount
-            End Get
-        End Property
-
-        Public ReadOnly Property UnitLabel As String
-            Get
-                Return CriterionShort
-            End Get
-        End Property
-
-        Public ReadOnly Property UnitText As String
-            Get
-                Return CriterionShort
-            End Get
-        End Property
-
         Public ReadOnly Property VariableCount As Integer
             Get
                 Return MaxGroup
@@ -1132,24 +1042,6 @@ Partial Friend NotInheritable Class SectionVariable
         Public ReadOnly Property VariableNames As String()
             Get
                 Return GroupNames
-            End Get
-        End Property
-
-        Public ReadOnly Property VelocityCorrection As Integer
-            Get
-                Return TermCount
-            End Get
-        End Property
-
-        Public ReadOnly Property WeightType As String
-            Get
-                Return CriterionLabel
-            End Get
-        End Property
-
-        Public ReadOnly Property Weights As Integer()
-            Get
-                Return RowList
             End Get
         End Property
     End Structure
