@@ -239,11 +239,11 @@ Partial Friend NotInheritable Class ChartBuilder2
         ' Unstaged charts take a single fixed mean and sigma. Staged charts read per-stage limits
         ' from the same setting slots, 36 to 38 and 40 to 41.
         If ChartParams.StageType = 0 Then
-            ChartCalculator.SetFixedMean(36, 37, 38, ChartParams.FixedMeanInt, ChartParams.fixedxbar, Records)
-            ChartCalculator.SetFixedSigma(ChartType, 40, 41, SectionCount, ChartParams.FixedSigma, Records)
+            ChartCalculator.ReadFixedMean(36, 37, 38, ChartParams.FixedMeanInt, ChartParams.fixedxbar, Records)
+            ChartCalculator.ReadFixedSigma(ChartType, 40, 41, SectionCount, ChartParams.FixedSigma, Records)
         Else
-            ChartCalculator.SetStageLimits(1, 36, 37, 38, ChartParams.FixedMeanInt, Samples, Order, Total, Records)
-            ChartCalculator.SetStageLimits(2, ChartType, 40, 41, SectionCount, Readings, Order, Remaining, Records)
+            ChartCalculator.ReadStageValues(1, 36, 37, 38, ChartParams.FixedMeanInt, Samples, Order, Total, Records)
+            ChartCalculator.ReadStageValues(2, ChartType, 40, 41, SectionCount, Readings, Order, Remaining, Records)
         End If
         ' Marker and Code keep the first-pass FixedMeanInt and ChartType, because the second pass
         ' overwrites both.

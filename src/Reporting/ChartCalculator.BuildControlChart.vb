@@ -261,11 +261,11 @@ Namespace Reporting
                 AxialCount = AxialCount + 1 : End If
 
             If Parameters.StageType = 0 Then 'Then Constant xbar, constant sigma
-                ChartCalculator.SetFixedCenter(36, 37, 38, Parameters.FixedMeanInt, Parameters.fixedxbar, ResultItems)
-                ChartCalculator.SetFixedSigma(AxialCount, 40, 41, MemberIndex, Parameters.FixedSigma, ResultItems)
+                ChartCalculator.ReadFixedMean(36, 37, 38, Parameters.FixedMeanInt, Parameters.fixedxbar, ResultItems)
+                ChartCalculator.ReadFixedSigma(AxialCount, 40, 41, MemberIndex, Parameters.FixedSigma, ResultItems)
             Else 'Else Constant xbar, computed sigma
-                ChartCalculator.SetComputedLimits(1, 36, 37, 38, Parameters.FixedMeanInt, Xcoordinates, LayerIndex, HeaderRows, ResultItems)
-                ChartCalculator.SetComputedLimits(2, AxialCount, 40, 41, MemberIndex, Ycoordinates, LayerIndex, FooterRows, ResultItems)
+                ChartCalculator.ReadStageValues(1, 36, 37, 38, Parameters.FixedMeanInt, Xcoordinates, LayerIndex, HeaderRows, ResultItems)
+                ChartCalculator.ReadStageValues(2, AxialCount, 40, 41, MemberIndex, Ycoordinates, LayerIndex, FooterRows, ResultItems)
             End If
 
             ' ColumnWidth and LineCount keep the first-pass center-line setting and AxialCount,

@@ -64,23 +64,8 @@ Namespace Reporting
         Friend Shared Sub ReadFixedValue(ByVal methodItem As Integer, ByVal valueItem As Integer, ByVal columnItem As Integer, ByRef isFixed As Integer, ByRef value As Double, ByRef cells() As ReportTypes.CellRecord)
             ReadFixedMean(methodItem, valueItem, columnItem, isFixed, value, cells)
         End Sub
-        Friend Shared Sub SetFixedMean(ByVal methodItem As Integer, ByVal valueItem As Integer, ByVal columnItem As Integer, ByRef isFixed As Integer, ByRef value As Double, ByRef cells() As ReportTypes.CellRecord)
-            ReadFixedMean(methodItem, valueItem, columnItem, isFixed, value, cells)
-        End Sub
-        Friend Shared Sub SetFixedCenter(ByVal methodItem As Integer, ByVal valueItem As Integer, ByVal columnItem As Integer, ByRef isFixed As Integer, ByRef value As Double, ByRef cells() As ReportTypes.CellRecord)
-            ReadFixedMean(methodItem, valueItem, columnItem, isFixed, value, cells)
-        End Sub
-        Friend Shared Sub GetFixedLimit(ByVal methodItem As Integer, ByVal valueItem As Integer, ByVal columnItem As Integer, ByRef isFixed As Integer, ByRef value As Double, ByRef cells() As ReportTypes.CellRecord)
-            ReadFixedMean(methodItem, valueItem, columnItem, isFixed, value, cells)
-        End Sub
         Friend Shared Sub GetFixedMean(ByVal methodItem As Integer, ByVal valueItem As Integer, ByVal columnItem As Integer, ByRef isFixed As Integer, ByRef value As Double, ByRef cells() As ReportTypes.CellRecord)
             ReadFixedMean(methodItem, valueItem, columnItem, isFixed, value, cells)
-        End Sub
-        Friend Shared Sub SetFixedSigma(ByVal method As Integer, ByVal valueItem As Integer, ByVal columnItem As Integer, ByRef isFixed As Integer, ByRef value As Double, ByRef cells() As ReportTypes.CellRecord)
-            ReadFixedSigma(method, valueItem, columnItem, isFixed, value, cells)
-        End Sub
-        Friend Shared Sub GetFixedLimit2(ByVal method As Integer, ByVal valueItem As Integer, ByVal columnItem As Integer, ByRef isFixed As Integer, ByRef value As Double, ByRef cells() As ReportTypes.CellRecord)
-            ReadFixedSigma(method, valueItem, columnItem, isFixed, value, cells)
         End Sub
         Friend Shared Sub GetFixedSigma(ByVal method As Integer, ByVal valueItem As Integer, ByVal columnItem As Integer, ByRef isFixed As Integer, ByRef value As Double, ByRef cells() As ReportTypes.CellRecord)
             ReadFixedSigma(method, valueItem, columnItem, isFixed, value, cells)
@@ -88,22 +73,10 @@ Namespace Reporting
         Friend Shared Sub ReadFixedValues(ByVal kind As Integer, ByVal method As Integer, ByVal valueItem As Integer, ByVal columnItem As Integer, ByRef isFixed As Integer, ByRef values() As Double, ByVal rowCount As Integer, ByRef count As Integer, ByRef cells() As ReportTypes.CellRecord)
             ReadStageValues(kind, method, valueItem, columnItem, isFixed, values, rowCount, count, cells)
         End Sub
-        Friend Shared Sub SetStageLimits(ByVal kind As Integer, ByVal method As Integer, ByVal valueItem As Integer, ByVal columnItem As Integer, ByRef isFixed As Integer, ByRef values() As Double, ByVal rowCount As Integer, ByRef count As Integer, ByRef cells() As ReportTypes.CellRecord)
-            ReadStageValues(kind, method, valueItem, columnItem, isFixed, values, rowCount, count, cells)
-        End Sub
-        Friend Shared Sub GetFixedLimit3(ByVal kind As Integer, ByVal method As Integer, ByVal valueItem As Integer, ByVal columnItem As Integer, ByRef isFixed As Integer, ByRef values() As Double, ByVal rowCount As Integer, ByRef count As Integer, ByRef cells() As ReportTypes.CellRecord)
-            ReadStageValues(kind, method, valueItem, columnItem, isFixed, values, rowCount, count, cells)
-        End Sub
         Friend Shared Sub ReadStageLimits(ByVal kind As Integer, ByVal method As Integer, ByVal valueItem As Integer, ByVal columnItem As Integer, ByRef isFixed As Integer, ByRef values() As Double, ByVal rowCount As Integer, ByRef count As Integer, ByRef cells() As ReportTypes.CellRecord)
             ReadStageValues(kind, method, valueItem, columnItem, isFixed, values, rowCount, count, cells)
         End Sub
-        Friend Shared Sub SetStageValues(ByVal kind As Integer, ByVal method As Integer, ByVal valueItem As Integer, ByVal columnItem As Integer, ByRef isFixed As Integer, ByRef values() As Double, ByVal rowCount As Integer, ByRef count As Integer, ByRef cells() As ReportTypes.CellRecord)
-            ReadStageValues(kind, method, valueItem, columnItem, isFixed, values, rowCount, count, cells)
-        End Sub
         Friend Shared Sub ReadStageMeans(ByVal kind As Integer, ByVal method As Integer, ByVal valueItem As Integer, ByVal columnItem As Integer, ByRef isFixed As Integer, ByRef values() As Double, ByVal rowCount As Integer, ByRef count As Integer, ByRef cells() As ReportTypes.CellRecord)
-            ReadStageValues(kind, method, valueItem, columnItem, isFixed, values, rowCount, count, cells)
-        End Sub
-        Friend Shared Sub SetComputedLimits(ByVal kind As Integer, ByVal method As Integer, ByVal valueItem As Integer, ByVal columnItem As Integer, ByRef isFixed As Integer, ByRef values() As Double, ByVal rowCount As Integer, ByRef count As Integer, ByRef cells() As ReportTypes.CellRecord)
             ReadStageValues(kind, method, valueItem, columnItem, isFixed, values, rowCount, count, cells)
         End Sub
         Friend Shared Sub ReadStageFixedMeans(ByVal kind As Integer, ByVal method As Integer, ByVal valueItem As Integer, ByVal columnItem As Integer, ByRef isFixed As Integer, ByRef values() As Double, ByVal rowCount As Integer, ByRef count As Integer, ByRef cells() As ReportTypes.CellRecord)

@@ -277,11 +277,11 @@ Namespace Reporting
             ' Single-stage charts read one fixed mean and sigma (slots 36–38 and 40–41). Staged
             ' charts read per-stage limit lists bounded by the current sheet count.
             If Parameters.StageType = 0 Then
-                ChartCalculator.GetFixedLimit(36, 37, 38, Parameters.FixedMeanInt, Parameters.fixedxbar, _annotations)
-                ChartCalculator.GetFixedLimit2(Stage, 40, 41, _passCount, Parameters.FixedSigma, _annotations)
+                ChartCalculator.ReadFixedMean(36, 37, 38, Parameters.FixedMeanInt, Parameters.fixedxbar, _annotations)
+                ChartCalculator.ReadFixedSigma(Stage, 40, 41, _passCount, Parameters.FixedSigma, _annotations)
             Else
-                ChartCalculator.GetFixedLimit3(1, 36, 37, 38, Parameters.FixedMeanInt, _upperBounds, _lineNumber, _sampleCount, _annotations)
-                ChartCalculator.GetFixedLimit3(2, Stage, 40, 41, _passCount, _lowerBounds, _lineNumber, _outputIndex, _annotations)
+                ChartCalculator.ReadStageValues(1, 36, 37, 38, Parameters.FixedMeanInt, _upperBounds, _lineNumber, _sampleCount, _annotations)
+                ChartCalculator.ReadStageValues(2, Stage, 40, 41, _passCount, _lowerBounds, _lineNumber, _outputIndex, _annotations)
             End If
             ' These keep the first-pass mean setting and Stage, because both are overwritten
             ' before the second pass.

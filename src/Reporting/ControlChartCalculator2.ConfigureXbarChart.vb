@@ -243,11 +243,11 @@ Partial Friend NotInheritable Class ControlChartCalculator2
         ' Without stages, a single fixed mean and sigma are read. With stages, the per-stage
         ' values go into _bayWidths and _storyHeights.
         If _chartParams.StageType = 0 Then
-            ChartCalculator.SetFixedMean(36, 37, 38, _chartParams.FixedMeanInt, _chartParams.fixedxbar, _chartFields)
-            Call ChartCalculator.SetFixedSigma(_displayMode, 40, 41, _loadCaseCount, _chartParams.FixedSigma, _chartFields)
+            ChartCalculator.ReadFixedMean(36, 37, 38, _chartParams.FixedMeanInt, _chartParams.fixedxbar, _chartFields)
+            Call ChartCalculator.ReadFixedSigma(_displayMode, 40, 41, _loadCaseCount, _chartParams.FixedSigma, _chartFields)
         Else
-            Call ChartCalculator.SetStageValues(1, 36, 37, 38, _chartParams.FixedMeanInt, _bayWidths, _checkCount, _storyCount, _chartFields)
-            Call ChartCalculator.SetStageValues(2, _displayMode, 40, 41, _loadCaseCount, _storyHeights, _checkCount, _jointCount, _chartFields)
+            Call ChartCalculator.ReadStageValues(1, 36, 37, 38, _chartParams.FixedMeanInt, _bayWidths, _checkCount, _storyCount, _chartFields)
+            Call ChartCalculator.ReadStageValues(2, _displayMode, 40, 41, _loadCaseCount, _storyHeights, _checkCount, _jointCount, _chartFields)
         End If
         _memberCount = _chartParams.FixedMeanInt
         _groupCount = _displayMode
