@@ -250,7 +250,7 @@ Partial Friend NotInheritable Class AnalysisReport
 		' and the order come from the panel.
 		Select Case Parameters2.ReportData.MaxOrder
 			Case 0,1,2,3,4
-				ModelInitializer.ReverseInModel(Parameters2.ReportData)
+				ModelInitializer.BuildDefaultModel(Parameters2.ReportData)
 			Case Else
 
 				Parameters2.ReportData.InModel = CStr(Grids(23).ParagraphValues(0))

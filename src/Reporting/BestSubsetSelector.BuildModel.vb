@@ -175,7 +175,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
         ' string from item 23, with its order read from item 24.
         Select Case Data.ReportData.MaxOrder
             Case 0, 1, 2, 3, 4
-                ModelInitializer.GetCoeff(Data.ReportData)
+                ModelInitializer.BuildDefaultModel(Data.ReportData)
             Case Else
                 Data.ReportData.InModel = CStr(LayerItems(23).Mat(0))
                 Data.ReportData.MaxOrder = CInt(MathHelper.ReadDouble(LayerItems(24).Mat(0)))

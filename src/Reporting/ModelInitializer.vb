@@ -18,19 +18,7 @@ Module ModelInitializer
         BuildDefaultModel(model)
     End Sub
 
-    Sub ReverseInModel(ByRef model As CategoryModels.MdlModelType)
-        BuildDefaultModel(model)
-    End Sub
-
-    Sub GetCoeff(ByRef model As CategoryModels.MdlModelType)
-        BuildDefaultModel(model)
-    End Sub
-
     Sub SetModelTerms(ByRef model As CategoryModels.MdlModelType)
-        BuildDefaultModel(model)
-    End Sub
-
-    Sub EstimateMaxOrder(ByRef model As CategoryModels.MdlModelType)
         BuildDefaultModel(model)
     End Sub
 
@@ -85,20 +73,8 @@ Module ModelInitializer
         End If
     End Sub
 
-    Sub SingleResults(ByVal kind As Integer, ByRef model As BootSettings.MRType)
-        ComputeDurbinWatson(kind, model)
-    End Sub
-
 
     Sub CalcDurbinWatson(ByVal kind As Integer, ByRef model As BootSettings.MRType)
-        ComputeDurbinWatson(kind, model)
-    End Sub
-
-    Sub Initialize(ByVal kind As Integer, ByRef model As BootSettings.MRType)
-        ComputeDurbinWatson(kind, model)
-    End Sub
-
-    Sub SetPrec(ByVal kind As Integer, ByRef model As BootSettings.MRType)
         ComputeDurbinWatson(kind, model)
     End Sub
 

@@ -178,7 +178,7 @@ Partial Friend NotInheritable Class RegressionReport2
             ' explicit model string from option 245 and its order from option 244.
             Select Case .Mdl.MaxOrder
                 Case 0, 1, 2, 3, 4
-                    Call ModelInitializer.EstimateMaxOrder(.Mdl)
+                    Call ModelInitializer.BuildDefaultModel(.Mdl)
                 Case Else
                     .Mdl.InModel = _optionItems(245).Value(0)
                     .Mdl.MaxOrder = _

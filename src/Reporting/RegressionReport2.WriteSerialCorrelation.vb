@@ -78,7 +78,7 @@ Partial Friend NotInheritable Class RegressionReport2
 
       ' Keep this call ahead of the reads of _analysis.DW below. The second table makes the same
       ' call with 1 before reading _analysis.CO.DW.
-      Call ModelInitializer.SingleResults(0, _analysis)
+      Call ModelInitializer.ComputeDurbinWatson(0, _analysis)
 
       Call ReportPrinter.ApplyTabStops(_rulers(26), _printTarget)
 
@@ -115,7 +115,7 @@ Partial Friend NotInheritable Class RegressionReport2
       _printTarget.FirstSectionTitle = 1
       Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1167137), 0, _printTarget)
 
-      Call ModelInitializer.SingleResults(1, _analysis)
+      Call ModelInitializer.ComputeDurbinWatson(1, _analysis)
 
       Call ReportPrinter.ApplyTabStops(_rulers(26), _printTarget)
 

@@ -83,7 +83,7 @@ Namespace Reporting
                 Return
             End If
 
-            ModelInitializer.SetPrec(0, _regressionResult)
+            ModelInitializer.ComputeDurbinWatson(0, _regressionResult)
 
             digits = _regressionResult.FmtV(12)
             ' Uses the larger of FmtV(8) and FmtV(12), or 0 if either is zero. For example, 4 and

@@ -81,7 +81,7 @@ Partial Friend NotInheritable Class ReportBuilder24
         ReportPrinter.WriteSectionTitle(StringTable.GetString(953790), 0, _header)
         ReportPrinter.WriteBlankLine(_header)
 
-        ' When N exceeds MaxN, this exits before ModelInitializer.Initialize runs, so no
+        ' When N exceeds MaxN, this exits before ModelInitializer.ComputeDurbinWatson runs, so no
         ' Durbin-Watson values are written, only the notes about the limit.
         _modelResults.DW.MaxN = ReportSettings.MaxDurbinWatsonN
         If (_modelResults.DW.MaxN < _modelResults.N) Then
@@ -92,7 +92,7 @@ Partial Friend NotInheritable Class ReportBuilder24
             ReportPrinter.WriteBlankLine(_header)
             Exit Sub
         End If
-        ModelInitializer.Initialize(0, _modelResults)
+        ModelInitializer.ComputeDurbinWatson(0, _modelResults)
 
         'Place the statistics into the table.
         Ncooh = _modelResults.FmtV(12)
