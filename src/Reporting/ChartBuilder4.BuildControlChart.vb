@@ -381,7 +381,7 @@ Namespace Reporting
             ' The document and chart state are reset before titles and the first pass, so nothing
             ' from a previous report is carried over.
             ReportPrinter.ResetDocument(HeaderInfo)
-            ResetChartState()
+            InitializeRulers()
 
 
             SetReportTitles()
@@ -510,7 +510,7 @@ Namespace Reporting
             ' Only the second pass converts values and computes limits before drawing; the first
             ' pass draws straight from ComputeChartData.
             ConvertXbarValues()
-            ComputeLimits()
+            DrawSecondPassChart()
             DrawCharts()
             ReportPrinter.ReserveSectionSlots(FontSize, PointCountY, SectionItems, LabelTexts)
             ' The settings report is written only when both passes finish without error.

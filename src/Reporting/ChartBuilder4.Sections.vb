@@ -2,7 +2,7 @@ Namespace Reporting
 Partial Friend NotInheritable Class ChartBuilder4
 
     ''' <summary>The chart of the second pass, drawn after its values are stored.</summary>
-    Private Sub ComputeLimits()
+    Private Sub DrawSecondPassChart()
         WriteNotes()
     End Sub
 

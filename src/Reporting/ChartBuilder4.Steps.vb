@@ -7,7 +7,7 @@ Partial Friend NotInheritable Class ChartBuilder4
     End Function
 
     ''' <summary>The rulers the report's tables use (slots 1 to 8), set after the document is reset.</summary>
-    Private Sub ResetChartState()
+    Private Sub InitializeRulers()
         ReportPrinter.SetStandardRulers(RulerItems, 8)
     End Sub
 

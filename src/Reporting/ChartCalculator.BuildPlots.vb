@@ -112,7 +112,7 @@ Partial Friend NotInheritable Class ChartCalculator
                         Call ReportPrinter.ResolveSettings(1, WarningMessages(131) & InputPath, 131, 132, 7, S, SectionListCount, WarningMessages, _rulers, SectionList, SectionElement)
                     End If
                 End If
-                If (LayoutSpacing <> 0) Then Call WritePlotSection()
+                If (LayoutSpacing <> 0) Then Call WriteExceptionRows()
 
             End If
         Next LayoutRows

@@ -6,11 +6,6 @@ Partial Friend NotInheritable Class ChartCalculator
         Return ControlChartRules.KeepsRow(row, Parameters)
     End Function
 
-    ''' <summary>Whether the chart keeps this row by its row choices (ControlChartRules.KeepsRow).</summary>
-    Private Function SubgroupInUse(ByVal row As Integer) As Boolean
-        Return ControlChartRules.KeepsRow(row, Parameters)
-    End Function
-
     ''' <summary>The rulers the report's tables use (slots 1 to 15), set after the document is reset.</summary>
     Private Sub PrepareReport()
         ReportPrinter.SetStandardRulers(_rulers, 15)

@@ -26,7 +26,7 @@ Partial Friend NotInheritable Class ChartCalculator
 
                     If FilterEngine.IsRowAllowed(LayerTotal) Then
 
-                        IncludeCurrent = SubgroupInUse(LayerTotal)
+                        IncludeCurrent = CheckRowIncluded(LayerTotal)
                         If IncludeCurrent Then
 
                             If FirstRowFlag Then
@@ -72,7 +72,7 @@ Partial Friend NotInheritable Class ChartCalculator
 
                     If FilterEngine.IsRowAllowed(LayerTotal) Then
 
-                        IncludeCurrent = SubgroupInUse(LayerTotal)
+                        IncludeCurrent = CheckRowIncluded(LayerTotal)
                         If IncludeCurrent Then
 
                             Counter = Counter + 1
@@ -134,7 +134,7 @@ Partial Friend NotInheritable Class ChartCalculator
 
                     If FilterEngine.IsRowAllowed(LayerTotal) Then
 
-                        IncludeCurrent = SubgroupInUse(LayerTotal)
+                        IncludeCurrent = CheckRowIncluded(LayerTotal)
                         If IncludeCurrent Then
 
                             If FirstRowFlag Then
@@ -229,7 +229,7 @@ Partial Friend NotInheritable Class ChartCalculator
 
                     If FilterEngine.IsRowAllowed(LayerTotal) Then
 
-                        IncludeCurrent = SubgroupInUse(LayerTotal)
+                        IncludeCurrent = CheckRowIncluded(LayerTotal)
                         If IncludeCurrent Then
 
                             subi = subi + 1

@@ -129,7 +129,7 @@ Namespace Reporting
                         End If
                     End If
 
-                    If _emitSectionNotes <> 0 Then Call WriteSectionNotes()
+                    If _emitSectionNotes <> 0 Then Call WriteExceptionRows()
                 End If
 
             Next

@@ -464,7 +464,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
         ' Order matters: the document is reset and the ordered levels and titles are written
         ' before the chart is calculated and built.
         Call ReportPrinter.ResetDocument(_heType)
-        Call WriteOrderedLevels()
+        Call InitializeRulers()
         Call SetReportTitles()
         _pageIndex = 1
         Call CalculateXbarChart()

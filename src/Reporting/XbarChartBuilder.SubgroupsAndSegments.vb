@@ -33,7 +33,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 
 				If FilterEngine.IsRowAllowed(RowIndex) Then
 
-					RowIncluded = CheckRowMissing(RowIndex)
+					RowIncluded = CheckRowIncluded(RowIndex)
 
 					If RowIncluded = True Then
 
@@ -86,7 +86,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 			ObservationCount = 1
 			For RowIndex = _chartParams.First To _chartParams.Last
 				If FilterEngine.IsRowAllowed(RowIndex) Then
-					RowIncluded = CheckRowMissing(RowIndex)
+					RowIncluded = CheckRowIncluded(RowIndex)
 					If RowIncluded = True Then
 						Count += 1
 
@@ -156,7 +156,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 
 				If FilterEngine.IsRowAllowed(RowIndex) Then
 
-					RowIncluded = CheckRowMissing(RowIndex)
+					RowIncluded = CheckRowIncluded(RowIndex)
 
 					If RowIncluded = True Then
 
@@ -279,7 +279,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 			Count = 0
 			For RowIndex = _chartParams.First To _chartParams.Last
 				If FilterEngine.IsRowAllowed(RowIndex) Then
-					RowIncluded = CheckRowMissing(RowIndex)
+					RowIncluded = CheckRowIncluded(RowIndex)
 					If RowIncluded = True Then
 						Count += 1
 						' The first subgroup's labels come from its first row. Later subgroups

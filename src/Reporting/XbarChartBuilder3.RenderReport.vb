@@ -87,7 +87,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
 						ReportPrinter.ResolveSettings(1, LabelTexts(131) & FirstLabel, 131, 132, 7, VarNames2, SectionCount, LabelTexts, _rulers, SectionList, HeInfo)
 					End If
 				End If
-				If (ThirdSection <> 0) Then PrintStats()
+				If (ThirdSection <> 0) Then WriteExceptionRows()
 			End If
 		Next FirstSection
 

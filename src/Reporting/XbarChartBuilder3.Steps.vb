@@ -21,7 +21,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
     End Function
 
     ''' <summary>Whether the chart keeps this row by its row choices (ControlChartRules.KeepsRow).</summary>
-    Private Function DontLookAtRow(ByVal row As Integer) As Boolean
+    Private Function CheckRowIncluded(ByVal row As Integer) As Boolean
         Return ControlChartRules.KeepsRow(row, _chartParams)
     End Function
 
@@ -31,7 +31,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
     End Sub
 
     ''' <summary>The out-of-control points of section FirstSection (ControlChartRules.WriteExceptionRows).</summary>
-    Private Sub PrintStats()
+    Private Sub WriteExceptionRows()
         ControlChartRules.WriteExceptionRows(FirstSection, _chartParams, BarTypes, FirstNames, OrderIndexes(FirstSection), RankIndexes(FirstSection), StartIndex, LabelTexts, _rulers, SectionCount, SectionList, HeInfo, _panelForm)
     End Sub
 

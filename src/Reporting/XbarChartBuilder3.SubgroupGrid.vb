@@ -4,7 +4,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
     Private CellValues As Object(,)
 
     ''' <summary>
-    ''' Rows count only when FilterEngine.IsRowAllowed and DontLookAtRow both return True.
+    ''' Rows count only when FilterEngine.IsRowAllowed and CheckRowIncluded both return True.
     ''' FillOutputGrid repeats this rule, so both passes see the same rows.
     ''' </summary>
     Private Sub ComputeSubgroupSizes()
@@ -28,7 +28,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
             _chartParams.SubgroupSize = 0
             For RowCursor = _chartParams.First To _chartParams.Last
                 If FilterEngine.IsRowAllowed(RowCursor) Then
-                    IsEnabled = DontLookAtRow(RowCursor)
+                    IsEnabled = CheckRowIncluded(RowCursor)
                     If IsEnabled Then
 
                         If HeaderPending Then
@@ -75,7 +75,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
             RowCount2 = 1
             For RowCursor = _chartParams.First To _chartParams.Last
                 If FilterEngine.IsRowAllowed(RowCursor) Then
-                    IsEnabled = DontLookAtRow(RowCursor)
+                    IsEnabled = CheckRowIncluded(RowCursor)
                     If IsEnabled Then
 
                         DataCount = DataCount + 1
@@ -140,7 +140,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
 
             For RowCursor = _chartParams.First To _chartParams.Last
                 If FilterEngine.IsRowAllowed(RowCursor) Then
-                    IsEnabled = DontLookAtRow(RowCursor)
+                    IsEnabled = CheckRowIncluded(RowCursor)
                     If IsEnabled Then
                         If HeaderPending Then
 
@@ -239,7 +239,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
             i = 0
             For RowCursor = _chartParams.First To _chartParams.Last
                 If FilterEngine.IsRowAllowed(RowCursor) Then
-                    IsEnabled = DontLookAtRow(RowCursor)
+                    IsEnabled = CheckRowIncluded(RowCursor)
                     If IsEnabled Then
 
 

@@ -2,7 +2,7 @@ Namespace Reporting
 Partial Friend NotInheritable Class ZinbReportWriter
 
     ''' <summary>The rulers of the report's tables.</summary>
-    Private Sub LoadReferenceData()
+    Private Sub InitializeRulers()
         ReportPrinter.SetStandardRulers(_rulers, 14)
     End Sub
 

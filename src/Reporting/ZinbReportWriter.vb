@@ -178,7 +178,7 @@ Partial Friend NotInheritable Class ZinbReportWriter
 		Else
 			_outputRowCount = 0
 		End If
-		LoadReferenceData()
+		InitializeRulers()
 		ProgressReporter.DoEvents()
 
 		'*** Output Model information ***
