@@ -80,11 +80,11 @@ Namespace Reporting
                             ' same table layout.
                             Call BuildSumTables(0, matrix.Tables(tableIndex).Cells, matrix.Tables(tableIndex).GrandTotal, matrix.Tables(tableIndex).RowTotals, matrix.Tables(tableIndex).ColumnTotals)
                         Case 2
-                            Call WriteColumnB(0, matrix.Tables(tableIndex).Cells, matrix.Tables(tableIndex).GrandTotal, matrix.Tables(tableIndex).RowTotals, matrix.Tables(tableIndex).ColumnTotals, True)
+                            Call BuildRowShares(0, matrix.Tables(tableIndex).Cells, matrix.Tables(tableIndex).GrandTotal, matrix.Tables(tableIndex).RowTotals, matrix.Tables(tableIndex).ColumnTotals, True)
                         Case 3
-                            Call WriteColumnC(0, matrix.Tables(tableIndex).Cells, matrix.Tables(tableIndex).GrandTotal, matrix.Tables(tableIndex).RowTotals, matrix.Tables(tableIndex).ColumnTotals, True)
+                            Call BuildColumnShares(0, matrix.Tables(tableIndex).Cells, matrix.Tables(tableIndex).GrandTotal, matrix.Tables(tableIndex).RowTotals, matrix.Tables(tableIndex).ColumnTotals, True)
                         Case 4
-                            Call WriteColumnD(0, matrix.Tables(tableIndex).Cells, matrix.Tables(tableIndex).GrandTotal, matrix.Tables(tableIndex).RowTotals, matrix.Tables(tableIndex).ColumnTotals, True)
+                            Call BuildTotalShares(0, matrix.Tables(tableIndex).Cells, matrix.Tables(tableIndex).GrandTotal, matrix.Tables(tableIndex).RowTotals, matrix.Tables(tableIndex).ColumnTotals, True)
                     End Select
                 End If
             Next section
@@ -189,11 +189,11 @@ Namespace Reporting
                         Case 1
                             Call BuildSumTables(1, matrix.Tables(tableIndex).Cells, matrix.Tables(tableIndex).GrandTotal, matrix.Tables(tableIndex).RowTotals, matrix.Tables(tableIndex).ColumnTotals)
                         Case 2
-                            Call WriteColumnB(1, matrix.Tables(tableIndex).Cells, matrix.Tables(tableIndex).GrandTotal, matrix.Tables(tableIndex).RowTotals, matrix.Tables(tableIndex).ColumnTotals, True)
+                            Call BuildRowShares(1, matrix.Tables(tableIndex).Cells, matrix.Tables(tableIndex).GrandTotal, matrix.Tables(tableIndex).RowTotals, matrix.Tables(tableIndex).ColumnTotals, True)
                         Case 3
-                            Call WriteColumnC(1, matrix.Tables(tableIndex).Cells, matrix.Tables(tableIndex).GrandTotal, matrix.Tables(tableIndex).RowTotals, matrix.Tables(tableIndex).ColumnTotals, True)
+                            Call BuildColumnShares(1, matrix.Tables(tableIndex).Cells, matrix.Tables(tableIndex).GrandTotal, matrix.Tables(tableIndex).RowTotals, matrix.Tables(tableIndex).ColumnTotals, True)
                         Case 4
-                            Call WriteColumnD(1, matrix.Tables(tableIndex).Cells, matrix.Tables(tableIndex).GrandTotal, matrix.Tables(tableIndex).RowTotals, matrix.Tables(tableIndex).ColumnTotals, True)
+                            Call BuildTotalShares(1, matrix.Tables(tableIndex).Cells, matrix.Tables(tableIndex).GrandTotal, matrix.Tables(tableIndex).RowTotals, matrix.Tables(tableIndex).ColumnTotals, True)
                     End Select
                 End If
             Next section

@@ -44,17 +44,17 @@ Partial Friend NotInheritable Class ReportBuilder26
     End Sub
 
     ''' <summary>The run length table in percent of each row's total (tableKind as BuildSumTables).</summary>
-    Private Sub WriteColumnB(ByVal tableKind As Integer, ByRef table(,) As Object, ByRef total As Object, ByRef rowSums() As Object, ByRef columnSums() As Object, ByVal asPercent As Boolean)
+    Private Sub BuildRowShares(ByVal tableKind As Integer, ByRef table(,) As Object, ByRef total As Object, ByRef rowSums() As Object, ByRef columnSums() As Object, ByVal asPercent As Boolean)
         ShareTable(1, tableKind, table, total, rowSums, columnSums, asPercent)
     End Sub
 
     ''' <summary>The run length table in percent of each column's total.</summary>
-    Private Sub WriteColumnC(ByVal tableKind As Integer, ByRef table(,) As Object, ByRef total As Object, ByRef rowSums() As Object, ByRef columnSums() As Object, ByVal asPercent As Boolean)
+    Private Sub BuildColumnShares(ByVal tableKind As Integer, ByRef table(,) As Object, ByRef total As Object, ByRef rowSums() As Object, ByRef columnSums() As Object, ByVal asPercent As Boolean)
         ShareTable(2, tableKind, table, total, rowSums, columnSums, asPercent)
     End Sub
 
     ''' <summary>The run length table in percent of the grand total.</summary>
-    Private Sub WriteColumnD(ByVal tableKind As Integer, ByRef table(,) As Object, ByRef total As Object, ByRef rowSums() As Object, ByRef columnSums() As Object, ByVal asPercent As Boolean)
+    Private Sub BuildTotalShares(ByVal tableKind As Integer, ByRef table(,) As Object, ByRef total As Object, ByRef rowSums() As Object, ByRef columnSums() As Object, ByVal asPercent As Boolean)
         ShareTable(3, tableKind, table, total, rowSums, columnSums, asPercent)
     End Sub
 
