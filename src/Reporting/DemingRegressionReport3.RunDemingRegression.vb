@@ -138,7 +138,7 @@ Namespace Reporting
                 Next i
                 Analysis.NumGroupingLevels = LevelCount(1)
 
-                LevelBuilder.SortChangeFactCount _
+                LevelBuilder.BuildLevels _
                     (Analysis.NumGroupingLevels, Analysis.GroupingVars(1), GroupLevelIndex, OData, _
                      Analysis.GroupingLevels, Analysis.GroupingLabels, Sums)
 

@@ -28,9 +28,5 @@ Module LevelBuilder
         BuildLevels(count, factor, labelOption, values, levels, labels, work)
     End Sub
 
-    Sub SortChangeFactCount(ByVal count As Integer, ByRef factor As Factors.FactorType, ByVal labelOption As Integer, ByRef values(,) As Object, ByRef levels() As String, ByRef labels() As String, ByRef work(,) As Object)
-        BuildLevels(count, factor, labelOption, values, levels, labels, work)
-    End Sub
-
 End Module
 End Namespace
