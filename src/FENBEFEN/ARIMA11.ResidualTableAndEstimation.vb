@@ -33,7 +33,7 @@ Partial Public NotInheritable Class ARIMA11
 				RowValues(1) = Position
 				RowValues(2) = _offsetValue
 				RowValues(3) = ValueFormatter.FormatValue(_upperBoundValues(Position), StringTable.GetString(894086))
-				_scaleFactor = 1 - NormalDistribution.ComputeLogRatio(_upperBoundValues(Position), _offsetValue)
+				_scaleFactor = 1 - NormalDistribution.ChiSquareCdf(_upperBoundValues(Position), _offsetValue)
 				RowValues(4) = ValueFormatter.FormatValue(_scaleFactor, StringTable.GetString(892374))
 				If _scaleFactor < 0.05 Then
 					RowValues(5) = _labels(64)

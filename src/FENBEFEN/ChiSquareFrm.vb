@@ -19,7 +19,7 @@ Public Class ChiSquareFrm
             CalculatorFields.ReadValue(TextBox_Df.Text, df)) Then Exit Sub
         If chiSquare < 0 Or n <= 0 Or df <= 0 Then Exit Sub
         CalculatorFields.ShowValue(TextBox_W, Math.Sqrt(chiSquare / n))
-        CalculatorFields.ShowValue(TextBox_P, 1 - Reporting.NormalDistribution.ComputeLogRatio(chiSquare, df))
+        CalculatorFields.ShowValue(TextBox_P, 1 - Reporting.NormalDistribution.ChiSquareCdf(chiSquare, df))
     End Sub
 
 End Class

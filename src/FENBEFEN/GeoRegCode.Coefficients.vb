@@ -84,7 +84,7 @@ Partial Public NotInheritable Class GeoRegCode
 1000:           If Rd > 0 Then
 1010:               R1 = Md.Beta(I) / Rd
 1011:               R2 = R1 * R1
-1020:               R3 = 1 - Reporting.NormalDistribution.ComputeLogRatio(R2, 1.0#)
+1020:               R3 = 1 - Reporting.NormalDistribution.ChiSquareCdf(R2, 1.0#)
 1040:               Cells(6) = Reporting.ValueFormatter.FormatValue(Md.Beta(I) - Rs.ZAlpha * Rd, Formats(1))
 1050:               Cells(7) = Reporting.ValueFormatter.FormatValue(Md.Beta(I) + Rs.ZAlpha * Rd, Formats(1))
 1060:           Else

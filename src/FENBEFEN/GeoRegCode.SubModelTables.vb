@@ -179,7 +179,7 @@ Partial Public NotInheritable Class GeoRegCode
                 ' Abs keeps the statistic non-negative whichever likelihood is larger. For
                 ' example, a term log-likelihood of -120.5 against a model value of -118.0 gives
                 ' Difr 5.0, tested with the term's degrees of freedom.
-                Difr = 2 * Abs(PS.Model.Terms(J).LogLike - PS.LogLike) : Alph = 1.0 - NormalDistribution.ComputeLogRatio(Difr, CurrentDf)
+                Difr = 2 * Abs(PS.Model.Terms(J).LogLike - PS.LogLike) : Alph = 1.0 - NormalDistribution.ChiSquareCdf(Difr, CurrentDf)
                 Cells(4) = ValueFormatter.FormatValue(Difr, Formats(3))
                 Cells(5) = ValueFormatter.FormatValue(Alph, Formats(5))
 

@@ -29,9 +29,9 @@ Public Class ProbCalcFrm
             Case 1
                 lower = Reporting.NormalDistribution.Tdist(x, df1)
             Case 2
-                lower = Reporting.NormalDistribution.ComputeLogRatio(x, df1)
+                lower = Reporting.NormalDistribution.ChiSquareCdf(x, df1)
             Case 3
-                lower = Reporting.NormalDistribution.ComputeRatio(x, df1, df2)
+                lower = Reporting.NormalDistribution.FCdf(x, df1, df2)
             Case Else
                 lower = Reporting.NormalDistribution.NormalCdf(x)
         End Select

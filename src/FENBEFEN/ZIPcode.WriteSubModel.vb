@@ -101,7 +101,7 @@ Partial Public NotInheritable Class ZIPcode
                 Q = e.Beta(i) / Z
                 QSqr = Q * Q
                 ' Only Q squared is used, so the sign of Beta does not change P.
-                P = 1 - NormalDistribution.ComputeLogRatio(QSqr, 1)
+                P = 1 - NormalDistribution.ChiSquareCdf(QSqr, 1)
                 ' The limits are Beta -/+ ZAlpha * Z. For example, Beta 0.5, Z 0.1 and ZAlpha 1.96
                 ' give 0.304 and 0.696.
                 _rowValues(6) = ValueFormatter.FormatValue(e.Beta(i) - d.ZAlpha * Z, _formatStrings(1))

@@ -19,7 +19,7 @@ Module AgreementCalculator
             Return
         End If
         Dim alpha As Double = If(agr.CIAlpha > 0 AndAlso agr.CIAlpha < 1, agr.CIAlpha, 0.05)
-        Dim t As Double = NormalDistribution.Difference(1 - alpha / 2, n - 1)
+        Dim t As Double = NormalDistribution.TQuantile(1 - alpha / 2, n - 1)
         Dim sd As Double = diff.StdDev, k As Double = agr.LmtMultiplier
         Dim seMean As Double = sd / Math.Sqrt(n)
         agr.DiffMeanLCL = diff.Mean - t * seMean

@@ -79,8 +79,8 @@ Friend NotInheritable Class AlignmentTable
                 Dim expected() As Double = Fit(observed, k - 1)
                 Dim df As Integer = Degrees(k - 1)
                 Dim g2 As Double = LikelihoodRatio(observed, expected), x2 As Double = Pearson(observed, expected)
-                ProcedureSteps.WriteCells(New Object() {k & " and higher", df, ValueFormatter.FormatValue(g2, valueFormat), ValueFormatter.FormatValue(1 - NormalDistribution.ComputeLogRatio(g2, df), valueFormat),
-                    ValueFormatter.FormatValue(x2, valueFormat), ValueFormatter.FormatValue(1 - NormalDistribution.ComputeLogRatio(x2, df), valueFormat)}, HeData)
+                ProcedureSteps.WriteCells(New Object() {k & " and higher", df, ValueFormatter.FormatValue(g2, valueFormat), ValueFormatter.FormatValue(1 - NormalDistribution.ChiSquareCdf(g2, df), valueFormat),
+                    ValueFormatter.FormatValue(x2, valueFormat), ValueFormatter.FormatValue(1 - NormalDistribution.ChiSquareCdf(x2, df), valueFormat)}, HeData)
             Next k
             ReportPrinter.WriteBlankLine(HeData)
 
@@ -88,8 +88,8 @@ Friend NotInheritable Class AlignmentTable
             Dim modelDf As Integer = Degrees(order)
             Dim modelG2 As Double = LikelihoodRatio(observed, fitted), modelX2 As Double = Pearson(observed, fitted)
             ProcedureSteps.WriteHeading(New Object() {"Model of order", "DF", "Likelihood ratio", "Prob", "Pearson", "Prob"}, HeData)
-            ProcedureSteps.WriteCells(New Object() {order, modelDf, ValueFormatter.FormatValue(modelG2, valueFormat), ValueFormatter.FormatValue(If(modelDf > 0, 1 - NormalDistribution.ComputeLogRatio(modelG2, modelDf), 1.0#), valueFormat),
-                ValueFormatter.FormatValue(modelX2, valueFormat), ValueFormatter.FormatValue(If(modelDf > 0, 1 - NormalDistribution.ComputeLogRatio(modelX2, modelDf), 1.0#), valueFormat)}, HeData)
+            ProcedureSteps.WriteCells(New Object() {order, modelDf, ValueFormatter.FormatValue(modelG2, valueFormat), ValueFormatter.FormatValue(If(modelDf > 0, 1 - NormalDistribution.ChiSquareCdf(modelG2, modelDf), 1.0#), valueFormat),
+                ValueFormatter.FormatValue(modelX2, valueFormat), ValueFormatter.FormatValue(If(modelDf > 0, 1 - NormalDistribution.ChiSquareCdf(modelX2, modelDf), 1.0#), valueFormat)}, HeData)
             ReportPrinter.WriteBlankLine(HeData)
             ProcedureSteps.WriteHeading(names.Cast(Of Object).Concat({"Observed", "Expected", "Residual"}).ToArray(), HeData)
             For c As Integer = 0 To cellCount - 1

@@ -652,10 +652,10 @@ Partial Module AnalysisHelpers
                         ogt.Summary.Slot04 = Sqrt(ogt.Summary.Slot16)
                         ogt.Summary.Slot09 = ogt.Summary.Slot04 / Sqrt(ogt.Summary.Alpha)
                         ' The limits are the mean plus and minus Slot09 times the factor
-                        ' NormalDistribution.Difference returns for 0.975 and Alpha - 1. For
+                        ' NormalDistribution.TQuantile returns for 0.975 and Alpha - 1. For
                         ' example, factor 2 and Slot09 0.5 around mean 10 give 9 and 11.
-                        ogt.Summary.Slot21 = Mean - NormalDistribution.Difference(0.975, ogt.Summary.Alpha - 1) * ogt.Summary.Slot09
-                        ogt.Summary.Slot22 = Mean + NormalDistribution.Difference(0.975, ogt.Summary.Alpha - 1) * ogt.Summary.Slot09
+                        ogt.Summary.Slot21 = Mean - NormalDistribution.TQuantile(0.975, ogt.Summary.Alpha - 1) * ogt.Summary.Slot09
+                        ogt.Summary.Slot22 = Mean + NormalDistribution.TQuantile(0.975, ogt.Summary.Alpha - 1) * ogt.Summary.Slot09
                     End If
 
                     If (ogt.Assignments(23) Or ogt.Assignments(24)) <> 0 AndAlso (ogt.Summary.Alpha > 0 And SumSquares <> 0) Then

@@ -36,7 +36,7 @@ Partial Friend NotInheritable Class AnalysisReport
                 ' Abs keeps the likelihood-ratio statistic non-negative whichever log likelihood
                 ' is larger.
                 Tolerance = 2.0# * Math.Abs(Parameters2.NullLogLike - Parameters2.ModelLogLike)
-                Ratio = 1.0# - NormalDistribution.ComputeLogRatio(Tolerance, Threshold)
+                Ratio = 1.0# - NormalDistribution.ChiSquareCdf(Tolerance, Threshold)
                 _rowValues(4) = ValueFormatter.FormatValue(Tolerance, HeaderText)
                 _rowValues(5) = ValueFormatter.FormatValue(Ratio, SubtitleText)
             ElseIf Margin = Parameters2.ReportData.NumTerms + 1 Then
@@ -56,7 +56,7 @@ Partial Friend NotInheritable Class AnalysisReport
                 _rowValues(2) = Threshold
                 _rowValues(3) = ValueFormatter.FormatValue(-2.0# * Parameters2.ReportData.Terms(Margin).LogLike, HeaderText)
                 Tolerance = 2.0# * Abs(Parameters2.ReportData.Terms(Margin).LogLike - Parameters2.ModelLogLike)
-                Ratio = 1.0# - NormalDistribution.ComputeLogRatio(Tolerance, Threshold)
+                Ratio = 1.0# - NormalDistribution.ChiSquareCdf(Tolerance, Threshold)
                 _rowValues(4) = ValueFormatter.FormatValue(Tolerance, HeaderText)
                 _rowValues(5) = ValueFormatter.FormatValue(Ratio, SubtitleText)
 

@@ -116,7 +116,7 @@ Partial Friend NotInheritable Class AnalysisState
                 If _standardError > 0 Then
                     Multiplier = _coxModel.B(j) / _standardError
                     Tolerance = Multiplier * Multiplier
-                    UpperBound = 1.0 - NormalDistribution.ComputeLogRatio(Tolerance, 1.0)
+                    UpperBound = 1.0 - NormalDistribution.ChiSquareCdf(Tolerance, 1.0)
 
                     _rowValues(4) = ValueFormatter.FormatValue(Multiplier, _labels(3))
                     _rowValues(5) = ValueFormatter.FormatValue(UpperBound, _labels(5))

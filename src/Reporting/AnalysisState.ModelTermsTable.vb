@@ -59,7 +59,7 @@ Namespace Reporting
                         ' larger.
                         LowerBound = 2 * Math.Abs(_model.FullLogLike - _model.BaseLogLike)
                         ' This value goes into the probability column.
-                        Deviance = 1 - NormalDistribution.ComputeLogRatio(LowerBound, Mean)
+                        Deviance = 1 - NormalDistribution.ChiSquareCdf(LowerBound, Mean)
                         _rowValues(5) = ValueFormatter.FormatValue(LowerBound, _labels(3))
                         _rowValues(6) = ValueFormatter.FormatValue(Deviance, _labels(5))
                         ' This reads Fraction before the loop assigns it, so it holds whatever
@@ -92,7 +92,7 @@ Namespace Reporting
                         ' The chi-square for a term compares the model without that term against
                         ' the full model.
                         LowerBound = 2 * Math.Abs(_model.Results.Terms(termIndex).LogLike - _model.FullLogLike)
-                        Deviance = 1 - NormalDistribution.ComputeLogRatio(LowerBound, Mean)
+                        Deviance = 1 - NormalDistribution.ChiSquareCdf(LowerBound, Mean)
                         _rowValues(5) = ValueFormatter.FormatValue(LowerBound, _labels(3))
                         _rowValues(6) = ValueFormatter.FormatValue(Deviance, _labels(5))
                         ' Same R-squared as the full model row, but for the model without this

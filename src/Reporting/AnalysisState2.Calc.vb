@@ -379,7 +379,7 @@ Partial Friend NotInheritable Class AnalysisState2
         Dim h As Double
         TableBuilder.KruskalWallisStatistic(k, CType(values.Clone, Double(,)), sizes, h)
         LinRegOptions.TestStatistic = h
-        LinRegOptions.PValue = 1 - NormalDistribution.ComputeLogRatio(h, k - 1)
+        LinRegOptions.PValue = 1 - NormalDistribution.ChiSquareCdf(h, k - 1)
 
         ReDim EventCounts(1), Highs(1)
         EventCounts(1) = k - 1

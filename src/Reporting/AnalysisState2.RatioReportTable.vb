@@ -40,7 +40,7 @@ Partial Friend NotInheritable Class AnalysisState2
             ' This is the half-width of the mean-ratio limits, scaled by the spread over √n. A
             ' threshold of 95 gives the probability 1 − 0.05/2 = 0.975, with n−1 as the second
             ' argument.
-            Drift = NormalDistribution.Difference(1 - (1 - ThresholdValue / 100) / 2, _sampleSize - 1) * z / Math.Sqrt(_sampleSize)
+            Drift = NormalDistribution.TQuantile(1 - (1 - ThresholdValue / 100) / 2, _sampleSize - 1) * z / Math.Sqrt(_sampleSize)
             _rowValues(6) = ValueFormatter.FormatValue(_scaleFactor * CriticalValue, AppraisalFormat.RatioStats)
             ' With one item the limit inputs are degenerate, so both cells stay empty even though
             ' Drift was computed.
@@ -51,7 +51,7 @@ Partial Friend NotInheritable Class AnalysisState2
                 _rowValues(7) = ValueFormatter.FormatValue(_scaleFactor * (CriticalValue - Drift), AppraisalFormat.RatioStats)
                 _rowValues(8) = ValueFormatter.FormatValue(_scaleFactor * (CriticalValue + Drift), AppraisalFormat.RatioStats)
             End If
-            Loss = NormalDistribution.Difference(1 - (1 - ThresholdValue / 100) / 2, _sampleSize - 1)
+            Loss = NormalDistribution.TQuantile(1 - (1 - ThresholdValue / 100) / 2, _sampleSize - 1)
             ' This is the half-width of the weighted-ratio limits. For n = 1 the divisor √(n(n−1))
             ' is zero, which is why those cells are blanked below.
             Gain = Loss * Math.Sqrt(DataW(_itemIndex) - 2 * TStatistic * DataU(_itemIndex) + TStatistic ^ 2 * DataV(_itemIndex)) / (Multiplier * Math.Sqrt(_sampleSize * (_sampleSize - 1)))

@@ -116,7 +116,7 @@ Namespace Reporting
                             ' Ratio of the group rate to the reference rate, e.g. 0.3 / 0.2 = 1.5.
                             Epsilon = Effect / ExpectedRatio
                             df1 = count
-                            ExpectedValue = NormalDistribution.ComputeRatio(Epsilon, df1, df2)
+                            ExpectedValue = NormalDistribution.FCdf(Epsilon, df1, df2)
                             ' The upper tail gives the p-value. A non-positive ratio gets p = 1,
                             ' so it is never significant.
                             If Epsilon > 0 Then
@@ -201,7 +201,7 @@ Namespace Reporting
                 statistic = numerator / correction
                 df2 = (SampleIndices(1) ^ 2 - 1) / (3 * sumTerm)
                 ' Upper-tail p-value of the statistic against df1 and df2.
-                pValue = 1 - NormalDistribution.ComputeRatio(statistic, df1, df2)
+                pValue = 1 - NormalDistribution.FCdf(statistic, df1, df2)
             Else
                 statistic = MissingValue
                 df2 = MissingValue

@@ -114,10 +114,10 @@ Partial Friend NotInheritable Class BestSubsetSelector
                 RawValues(2) = DegreesOfFreedom
                 RawValues(3) = ValueFormatter.FormatValue(-2 * Data.NullLogLike, LabelX)
                 ' This is twice the log-likelihood gap. For example, null -120 and model -110 give
-                ' 20. The p-value is one minus what ComputeLogRatio returns for this statistic and
+                ' 20. The p-value is one minus what ChiSquareCdf returns for this statistic and
                 ' df.
                 EffectSize = 2 * Math.Abs(Data.NullLogLike - Data.ModelLogLike)
-                PValue = 1 - NormalDistribution.ComputeLogRatio(EffectSize, DegreesOfFreedom)
+                PValue = 1 - NormalDistribution.ChiSquareCdf(EffectSize, DegreesOfFreedom)
 
                 RawValues(4) = ValueFormatter.FormatValue(EffectSize, LabelX)
                 RawValues(5) = ValueFormatter.FormatValue(PValue, NoteText)
@@ -139,7 +139,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
 
                 RawValues(3) = ValueFormatter.FormatValue(-2 * Data.ReportData.Terms(Phase2).LogLike, LabelX)
                 EffectSize = 2 * Math.Abs(Data.ReportData.Terms(Phase2).LogLike - Data.ModelLogLike)
-                PValue = 1 - NormalDistribution.ComputeLogRatio(EffectSize, DegreesOfFreedom)
+                PValue = 1 - NormalDistribution.ChiSquareCdf(EffectSize, DegreesOfFreedom)
                 RawValues(4) = ValueFormatter.FormatValue(EffectSize, LabelX)
                 RawValues(5) = ValueFormatter.FormatValue(PValue, NoteText)
             End If

@@ -111,9 +111,9 @@ Namespace Reporting
 				' missing-value sentinel and no marker is shown.
 				If AltModel.MSError > 0 Then
 					OffsetValue = StandardError / AltModel.MSError
-					' The printed probability is 1 minus what ComputeRatio returns for this F and
+					' The printed probability is 1 minus what FCdf returns for this F and
 					' its degrees of freedom.
-					SpreadValue = 1 - NormalDistribution.ComputeRatio(OffsetValue, MinimumValue, AltModel.DFe)
+					SpreadValue = 1 - NormalDistribution.FCdf(OffsetValue, MinimumValue, AltModel.DFe)
 					If AltModel.DFe > 0 Then CenterValue = NormalDistribution.ComputeQuantile(1 - AltModel.AlphaTests, MinimumValue, AltModel.DFe)
 					If SpreadValue <= _options.AlphaTests Then
 						_probMarker = StringTable.GetString(199614)

@@ -131,9 +131,9 @@ Namespace Reporting
                 Next rowIndex
                 ' G² = 2 Σ O ln(O / E).
                 BottomMargin = 2.0# * BottomMargin
-                GutterWidth = 1.0# - NormalDistribution.ComputeLogRatio(RightMargin, Variance)
-                HeaderHeight = 1.0# - NormalDistribution.ComputeLogRatio(TopMargin, Variance)
-                FooterHeight = 1.0# - NormalDistribution.ComputeLogRatio(BottomMargin, Variance)
+                GutterWidth = 1.0# - NormalDistribution.ChiSquareCdf(RightMargin, Variance)
+                HeaderHeight = 1.0# - NormalDistribution.ChiSquareCdf(TopMargin, Variance)
+                FooterHeight = 1.0# - NormalDistribution.ChiSquareCdf(BottomMargin, Variance)
                 ProgressReporter.DoEvents()
                 ' With none of these options set, every measure below keeps its value from before
                 ' this call.
@@ -141,7 +141,7 @@ Namespace Reporting
                 If (Spacing <> 0) Then
                     If IsDirty Then
                         If (Y > 0.0#) Then
-                            Z = 1.0# - NormalDistribution.ComputeLogRatio(X, Y)
+                            Z = 1.0# - NormalDistribution.ChiSquareCdf(X, Y)
                             ' With a single pair the test is McNemar's, and an exact binomial
                             ' probability with p = 0.5 is added.
                             If Y = 1.0# Then

@@ -47,10 +47,10 @@ Namespace Reporting
                 LayerCount = LayerCount - 1
             End If
 
-            ' ComputeLogRatio is only called with at least one degree of freedom. Otherwise
+            ' ChiSquareCdf is only called with at least one degree of freedom. Otherwise
             ' Pressure is 0, so the third row will always get the first label.
             If LayerCount >= 1 Then
-                Pressure = 1 - NormalDistribution.ComputeLogRatio(Shear, LayerCount)
+                Pressure = 1 - NormalDistribution.ChiSquareCdf(Shear, LayerCount)
             Else
                 Pressure = 0
             End If

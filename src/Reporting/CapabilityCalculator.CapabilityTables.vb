@@ -211,7 +211,7 @@ Partial Friend NotInheritable Class CapabilityCalculator
         ' With fewer than one degree of freedom the value is set to 0, which falls below any
         ' positive Top.
         If (Counter >= 1) Then
-            Minimum = 1.0# - NormalDistribution.ComputeLogRatio(Left, Counter)
+            Minimum = 1.0# - NormalDistribution.ChiSquareCdf(Left, Counter)
         Else
             Minimum = 0.0#
         End If

@@ -68,7 +68,7 @@ Partial Friend NotInheritable Class ChartLayout
                 ' 4.0.
                 AxisMinY = Scale / BinWidth
                 AxisMaxX = GroupSize
-                AxisMinX = NormalDistribution.ComputeRatio(AxisMinY, AxisMaxX, AxisMaxY)
+                AxisMinX = NormalDistribution.FCdf(AxisMinY, AxisMaxX, AxisMaxY)
                 ' The distribution result is complemented to give the probability. A non-positive
                 ' F reports a probability of exactly 1.
                 If AxisMinY > 0.0# Then
@@ -150,7 +150,7 @@ Partial Friend NotInheritable Class ChartLayout
                         If BinWidth > 0# Then
                             AxisMinY = Scale / BinWidth
                             AxisMaxX = GroupSize
-                            AxisMinX = NormalDistribution.ComputeRatio(AxisMinY, AxisMaxX, AxisMaxY)
+                            AxisMinX = NormalDistribution.FCdf(AxisMinY, AxisMaxX, AxisMaxY)
                             If AxisMinY > 0.0# Then
                                 AxisMinX = 1.0# - AxisMinX
                             Else

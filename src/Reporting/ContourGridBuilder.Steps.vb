@@ -19,7 +19,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
         If df > 0 Then meanSquare = sumSquares / df
         If df > 0 AndAlso errorMS > 0 AndAlso errorDF > 0 Then
             ratio = CDbl(meanSquare) / errorMS
-            probability = 1.0# - NormalDistribution.ComputeRatio(CDbl(ratio), df, errorDF)
+            probability = 1.0# - NormalDistribution.FCdf(CDbl(ratio), df, errorDF)
         End If
         If total > 0 Then share = sumSquares / total
         ReportPrinter.WriteRow(label, 0, df, 0, sumSquares, digits, meanSquare, digits, ratio, digits, probability, digits, share, digits, he)
@@ -36,7 +36,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
         Dim share As Object = ""
         If errorMS > 0 AndAlso errorDF > 0 Then
             t = Math.Sign(coefficient) * Math.Sqrt(Math.Abs(sumSquares) / errorMS)
-            probability = 1.0# - NormalDistribution.ComputeRatio(CDbl(t) * CDbl(t), 1.0#, errorDF)
+            probability = 1.0# - NormalDistribution.FCdf(CDbl(t) * CDbl(t), 1.0#, errorDF)
         End If
         If total > 0 Then share = sumSquares / total
         ReportPrinter.WriteRow(label, 0, 1, 0, coefficient, digits, sumSquares, digits, t, digits, probability, digits, share, digits, he)

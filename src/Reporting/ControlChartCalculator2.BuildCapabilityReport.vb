@@ -190,7 +190,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
         ' With fewer than one degree of freedom no statistic is computed, and _modulusX is set to
         ' 0.
         If (_segmentCount >= 1) Then
-            _modulusX = 1.0 - NormalDistribution.ComputeLogRatio(_webThickness, _segmentCount)
+            _modulusX = 1.0 - NormalDistribution.ChiSquareCdf(_webThickness, _segmentCount)
         Else
             _modulusX = 0.0
         End If

@@ -808,7 +808,7 @@ L1:     Cursor.Current = Cursors.Default
                         ' The upper tail is doubled to give a two-sided level. A |r| at or near 1
                         ' is reported as 0 rather than dividing by zero.
                         tValue = Math.Abs(corrValue * Math.Sqrt(degreesFreedom / (1.0# - corrValue * corrValue)))
-                        probability = (1.0# - NormalDistribution.Scale(tValue, degreesFreedom)) * 2.0#
+                        probability = (1.0# - NormalDistribution.TCdf(tValue, degreesFreedom)) * 2.0#
                     Else
                         probability = 0.0#
                     End If

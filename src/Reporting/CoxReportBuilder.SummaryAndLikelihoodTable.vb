@@ -121,7 +121,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
                 ' example, LogLike = -100 and LogLike0 = -112 give 2 × 12 = 24 on
                 ' NumActiveXs degrees of freedom.
                 _chiSquare = 2.0# * Math.Abs(_analysis.LogLike - _analysis.LogLike0)
-                _pValue = 1.0# - NormalDistribution.ComputeLogRatio(_chiSquare, _degreesFreedom)
+                _pValue = 1.0# - NormalDistribution.ChiSquareCdf(_chiSquare, _degreesFreedom)
                 _cellValues(4) = ValueFormatter.FormatValue(_chiSquare, _labels(3))
                 _cellValues(5) = ValueFormatter.FormatValue(_pValue, _labels(5))
             ElseIf _termIndex = _analysis.DataSet.NumTerms + 1 Then
@@ -137,7 +137,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
                 ' Each term's log-likelihood is compared with the full model's LogLike,
                 ' using that term's own NumDF.
                 _chiSquare = 2.0# * Math.Abs(_analysis.DataSet.Terms(_termIndex).LogLike - _analysis.LogLike)
-                _pValue = 1.0# - NormalDistribution.ComputeLogRatio(_chiSquare, _degreesFreedom)
+                _pValue = 1.0# - NormalDistribution.ChiSquareCdf(_chiSquare, _degreesFreedom)
                 _cellValues(4) = ValueFormatter.FormatValue(_chiSquare, _labels(3))
                 _cellValues(5) = ValueFormatter.FormatValue(_pValue, _labels(5))
             End If

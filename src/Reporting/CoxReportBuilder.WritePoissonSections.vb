@@ -73,7 +73,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
                 ' adjustment 100 and 4 predictors give 4 / 100 = 0.04.
                 _adjustedValue = _chiSquare2 / (_adjustment - _model.NumActiveXs + _chiSquare2)
 
-                _stepSize = 1 - NormalDistribution.ComputeLogRatio(_residualVariance * _residualVariance, 1)
+                _stepSize = 1 - NormalDistribution.ChiSquareCdf(_residualVariance * _residualVariance, 1)
                 _cellValues(6) = ValueFormatter.FormatValue(_residualVariance, _labels(3))
 
                 _cellValues(7) = ValueFormatter.FormatValue(_stepSize, _labels(5))

@@ -105,7 +105,7 @@ Partial Module CurveFitRoutines
         fpt.Sgm2 = If(df > 0, fpt.SSError / df, 0)
         fpt.LogSgm2 = If(fpt.Sgm2 > 0, Math.Log(fpt.Sgm2), 0)
         fpt.SdErr = Math.Sqrt(fpt.Sgm2)
-        fpt.TV = If(df > 0, Math.Abs(NormalDistribution.Difference(fpt.Alpha / 2, df)), 0)
+        fpt.TV = If(df > 0, Math.Abs(NormalDistribution.TQuantile(fpt.Alpha / 2, df)), 0)
         For i As Integer = 1 To n
             stdErr(i) = fpt.SdErr * Math.Sqrt(Math.Max(0, corrInv(i, i)))
             If stdErr(i) > 0 AndAlso fpt.Beta IsNot Nothing AndAlso i <= UBound(fpt.Beta) Then t(i) = fpt.Beta(i) / stdErr(i)

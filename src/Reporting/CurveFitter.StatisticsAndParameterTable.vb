@@ -88,7 +88,7 @@ Namespace Reporting
             If DegreesFree > 0 Then
                 ' The absolute value keeps the lower limit below the upper limit for a
                 ' non-negative standard error.
-                EstimatedError = System.Math.Abs(NormalDistribution.Difference(FitSettings.FPT.Alpha / 2, DegreesFree))
+                EstimatedError = System.Math.Abs(NormalDistribution.TQuantile(FitSettings.FPT.Alpha / 2, DegreesFree))
             Else
                 EstimatedError = 0
             End If
@@ -110,7 +110,7 @@ Namespace Reporting
                     If ScaledVector(ParamLoop) > 0 Then
                         ' Beta 2.5 over standard error 0.5 gives a t-value of 5.
                         Pvalue = FitSettings.FPT.Beta(ParamLoop) / ScaledVector(ParamLoop)
-                        PrValue = 1 - NormalDistribution.Scale(Pvalue, DegreesFree)
+                        PrValue = 1 - NormalDistribution.TCdf(Pvalue, DegreesFree)
                     End If
                 End If
                 ReportPrinter.WriteRow(ParamLabels(ParamLoop), 0, ValueFormatter.FormatValue(FitSettings.FPT.Beta(ParamLoop), FormatHigh), PrintMode, ValueFormatter.FormatValue(ScaledVector(ParamLoop), FormatValueB), PrintMode, ValueFormatter.FormatValue(Pvalue, FormatDiff), PrintMode, ValueFormatter.FormatValue(PrValue, FormatSpan), PrintMode, ValueFormatter.FormatValue(ScratchObject(1), FormatHigh), PrintMode, ValueFormatter.FormatValue(ScratchObject(2), FormatHigh), PrintMode, TableFormat)

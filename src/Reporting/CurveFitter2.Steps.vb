@@ -13,7 +13,7 @@ Namespace Reporting
         ''' </summary>
         Private Sub WriteReport()
             Dim degreesFree As Double = FitType.FPT.NumNmObs - FitType.FPT.NumParms
-            Dim multiplier As Double = If(degreesFree > 0, Math.Abs(NormalDistribution.Difference(FitType.FPT.Alpha / 2, degreesFree)), 0)
+            Dim multiplier As Double = If(degreesFree > 0, Math.Abs(NormalDistribution.TQuantile(FitType.FPT.Alpha / 2, degreesFree)), 0)
             Dim level As String = ValueFormatter.FormatValue(100 * (1 - FitType.FPT.Alpha), StringTable.GetString(896481)) & StringTable.GetString(29085)
             Dim t, probability As Double
             ReportSettings.PageLayout.OutputWidth = 12 + FitType.FPT.NumParms
@@ -34,7 +34,7 @@ Namespace Reporting
                 probability = -1.7E+308
                 If degreesFree > 0 AndAlso JacobianRow(ParamIndex) > 0 Then
                     t = FitType.FPT.Beta(ParamIndex) / JacobianRow(ParamIndex)
-                    probability = 2 * (1 - NormalDistribution.Scale(Math.Abs(t), degreesFree))
+                    probability = 2 * (1 - NormalDistribution.TCdf(Math.Abs(t), degreesFree))
                 End If
                 ReportPrinter.WriteRow(RowLabels(ParamIndex), 0, FitType.FPT.Beta(ParamIndex), FormatMode, JacobianRow(ParamIndex), FormatMode,
                     t, FormatMode, probability, FormatMode, FitType.FPT.Beta(ParamIndex) - multiplier * JacobianRow(ParamIndex), FormatMode,

@@ -202,7 +202,7 @@ Module DecompositionRoutines
          If SSSmall < 0.0 Then
             SSSmall = 0.0
          End If
-         p1 = 1.0 - NormalDistribution.ComputeLogRatio(SSSmall, v1)
+         p1 = 1.0 - NormalDistribution.ChiSquareCdf(SSSmall, v1)
          f1 = lambdafactor_Renamed
          f2 = nf
          Dim f3 As Double = nd
@@ -210,7 +210,7 @@ Module DecompositionRoutines
             f3 = 32000
          End If
          If f1 > 0.0 Then
-            lrPValue = 1.0 - NormalDistribution.ComputeRatio(f1, f2, f3)
+            lrPValue = 1.0 - NormalDistribution.FCdf(f1, f2, f3)
          Else
             f1 = 0.0 : lrPValue = 1.0
          End If

@@ -181,14 +181,14 @@ Module DemingCalculator
             reg.Group(group) = grp
             Return
         End If
-        grp.TValue_CI = NormalDistribution.Difference(1 - reg.Alpha_CI / 2, grp.DF)
+        grp.TValue_CI = NormalDistribution.TQuantile(1 - reg.Alpha_CI / 2, grp.DF)
         Dim hypothesis() As Double = {0, 1}
         For k As Integer = 0 To 1
             grp.BetaLCL(k) = grp.Beta(k) - grp.TValue_CI * grp.BetaSE(k)
             grp.BetaUCL(k) = grp.Beta(k) + grp.TValue_CI * grp.BetaSE(k)
             If grp.BetaSE(k) > 0 Then
                 grp.TStat(k) = (grp.Beta(k) - hypothesis(k)) / grp.BetaSE(k)
-                grp.PValue(k) = 2 * (1 - NormalDistribution.Scale(Math.Abs(grp.TStat(k)), grp.DF))
+                grp.PValue(k) = 2 * (1 - NormalDistribution.TCdf(Math.Abs(grp.TStat(k)), grp.DF))
             Else
                 grp.TStat(k) = Missing : grp.PValue(k) = Missing
             End If

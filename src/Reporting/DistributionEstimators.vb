@@ -432,8 +432,8 @@ Module DistributionEstimators
         biweight.N = n
         biweight.LocationTuning = results.LocationTuning
         biweight.ScaleTuning = tuning
-        biweight.LowerCritical = NormalDistribution.Difference(results.LowerProbability, df)
-        biweight.UpperCritical = NormalDistribution.Difference(results.UpperProbability, df)
+        biweight.LowerCritical = NormalDistribution.TQuantile(results.LowerProbability, df)
+        biweight.UpperCritical = NormalDistribution.TQuantile(results.UpperProbability, df)
         biweight.MaxIterations = results.MaxIterations
         biweight.Tolerance = results.Tolerance
         biweight.MadDivisor = results.MadDivisor

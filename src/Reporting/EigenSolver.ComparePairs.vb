@@ -54,7 +54,7 @@ Partial Module EigenSolver
                                 ' outer loop, so PairMatrix(j, i) is already filled when i
                                 ' > j.
                                 If i < j Then
-                                    jsig = NormalDistribution.AdjustThreshold(dfr, df2, x.ErrorDF)
+                                    jsig = NormalDistribution.RangeUpperTailProbability(dfr, df2, x.ErrorDF)
                                     If x.TestMethod = 2 Then
                                         jsig = 1 - (1 - jsig) ^ (1 / (df2 - 1))
                                     End If

@@ -141,13 +141,13 @@ Partial Module EigenSolver
 			DF = Stats.ErrorDF
 			' The two-sided limit puts half of Alpha in each tail; an Alpha of 0.05 uses 0.025.
 			HalfAlpha = Stats.Alpha / 2
-			TCrit = Math.Abs(NormalDistribution.Difference(HalfAlpha, DF))
+			TCrit = Math.Abs(NormalDistribution.TQuantile(HalfAlpha, DF))
 			Stats.LowerLimit = Stats.ContrastValue - StdErr * TCrit
 			Stats.UpperLimit = Stats.ContrastValue + StdErr * TCrit
 			Stats.TValue = Stats.ContrastValue / StdErr
 			Stats.TValue = Math.Abs(Stats.TValue)
 			' The upper-tail area of |t| is doubled to give a two-sided probability.
-			Stats.ProbLevel = (1 - NormalDistribution.Scale(Stats.TValue, Stats.ErrorDF)) * 2
+			Stats.ProbLevel = (1 - NormalDistribution.TCdf(Stats.TValue, Stats.ErrorDF)) * 2
 			
 			HeaderDone = 0
 			For J = 1 To Stats.GroupCount
@@ -200,16 +200,16 @@ Partial Module EigenSolver
 			Case 4, 25
 				Stats.TValue = NormalDistribution.RangeQuantile(1 - Stats.Alpha, Stats.GroupCount, Stats.ErrorDF)
 			Case 3
-				Stats.TValue = Math.Abs(NormalDistribution.Difference(Stats.Alpha / 2, Stats.ErrorDF))
+				Stats.TValue = Math.Abs(NormalDistribution.TQuantile(Stats.Alpha / 2, Stats.ErrorDF))
 			Case 5
 				' This is the square root of (GroupCount - 1) times the F quantile.
 				Stats.TValue = Math.Sqrt((Stats.GroupCount - 1.0) * Math.Abs(NormalDistribution.FQuantile(1 - Stats.Alpha, Stats.GroupCount - 1.0, Stats.ErrorDF)))
 			Case 6
-				Stats.TValue = Math.Abs(NormalDistribution.Difference(Stats.Alpha / (2 * (Stats.GroupCount - 1.0)), Stats.ErrorDF))
+				Stats.TValue = Math.Abs(NormalDistribution.TQuantile(Stats.Alpha / (2 * (Stats.GroupCount - 1.0)), Stats.ErrorDF))
 			Case 7
 				' Alpha is split over GroupCount * (GroupCount - 1) tails; with 4 groups and 0.05
 				' that is 0.05 / 12.
-				Stats.TValue = Math.Abs(NormalDistribution.Difference(Stats.Alpha / (Stats.GroupCount * (Stats.GroupCount - 1.0)), Stats.ErrorDF))
+				Stats.TValue = Math.Abs(NormalDistribution.TQuantile(Stats.Alpha / (Stats.GroupCount * (Stats.GroupCount - 1.0)), Stats.ErrorDF))
 			Case 20, 22, 24
 				ReDim Stats.TwoSidedValues(Stats.GroupCount)
 				ReDim NList(Stats.GroupCount)

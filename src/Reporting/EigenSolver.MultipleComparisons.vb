@@ -220,7 +220,7 @@ Partial Module EigenSolver
                                 ' The probability depends on q, the number of groups and the error
                                 ' degrees of freedom. Without a positive MSE, column 7 stays
                                 ' empty.
-                                Dim qProb As Double = NormalDistribution.AdjustThreshold(q, cell.GroupCount, cell.ErrorDF)
+                                Dim qProb As Double = NormalDistribution.RangeUpperTailProbability(q, cell.GroupCount, cell.ErrorDF)
 
                                 s(7) = ValueFormatter.FormatValue(qProb, StringTable.GetString(562018))
                             Else

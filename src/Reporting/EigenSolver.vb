@@ -206,7 +206,7 @@ Partial Module EigenSolver
         t1 = a1 / 2.0
         ' Only the magnitude is kept, so the bound is non-negative whatever sign Difference
         ' returns.
-        Z1 = Math.Abs(NormalDistribution.Difference(t1, ca2))
+        Z1 = Math.Abs(NormalDistribution.TQuantile(t1, ca2))
         HalfAbsValue = Z1
     End Function
 

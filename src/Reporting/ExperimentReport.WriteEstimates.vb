@@ -57,7 +57,7 @@ Partial Friend NotInheritable Class ExperimentReport
 					Scale = ProgressStep
 
 					If (RatioValue > 0) Then
-						MinRatio = 1 - NormalDistribution.ComputeRatio(RatioValue, Scale, RatioLimit)
+						MinRatio = 1 - NormalDistribution.FCdf(RatioValue, Scale, RatioLimit)
 					Else
 						MinRatio = 1
 					End If

@@ -244,13 +244,13 @@ Partial Friend NotInheritable Class FactorAnalysisReport
 		Else
 			CutoffLower = 0.0
 		End If
-		' Clamping keeps every value passed to ComputeRatio at zero or above.
+		' Clamping keeps every value passed to FCdf at zero or above.
 		If (CutoffLower < 0.0) Then CutoffLower = 0.0
 		If (MinLimit < 0.0) Then MinLimit = 0.0
 		If (MaxLimit < 0.0) Then MaxLimit = 0.0
 		ResidualSum = MinLimit
 		TotalVariance = MaxLimit
-		DisplayScale = 1.0 - NormalDistribution.ComputeRatio(CutoffLower, ResidualSum, TotalVariance)
+		DisplayScale = 1.0 - NormalDistribution.FCdf(CutoffLower, ResidualSum, TotalVariance)
 	End Sub
 #End Region
 End Class

@@ -116,7 +116,7 @@ Friend NotInheritable Class FactorialAnovaReport
             Dim f As Double = ss / df / errorMS
             ProcedureSteps.WriteCells(New Object() {String.Join("*", Enumerable.Range(0, k).Where(Function(j) (mask And (1 << j)) <> 0).Select(Function(j) names(j))), df,
                 ValueFormatter.FormatValue(ss, valueFormat), ValueFormatter.FormatValue(ss / df, valueFormat), ValueFormatter.FormatValue(f, valueFormat),
-                ValueFormatter.FormatValue(1 - NormalDistribution.ComputeRatio(f, df, errorDf), valueFormat)}, HeData)
+                ValueFormatter.FormatValue(1 - NormalDistribution.FCdf(f, df, errorDf), valueFormat)}, HeData)
         Next mask
         ProcedureSteps.WriteCells(New Object() {"Error", errorDf, ValueFormatter.FormatValue(errorSS, valueFormat), ValueFormatter.FormatValue(errorMS, valueFormat)}, HeData)
         ProcedureSteps.WriteCells(New Object() {"Total", n - 1, ValueFormatter.FormatValue(totalSS, valueFormat)}, HeData)

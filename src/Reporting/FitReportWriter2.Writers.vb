@@ -43,7 +43,7 @@ Partial Friend NotInheritable Class FitReportWriter2
     Private Sub WriteFitReport(ByRef fit As FitModels.CFitType, ByRef other As FitModels.CFitType)
         If fit.ShowEstimation = 0 Then Exit Sub
         Dim df As Double = fit.FPT.NumNmObs - fit.FPT.NumParms
-        Dim multiplier As Double = If(df > 0, Math.Abs(NormalDistribution.Difference(fit.FPT.Alpha / 2, df)), 0)
+        Dim multiplier As Double = If(df > 0, Math.Abs(NormalDistribution.TQuantile(fit.FPT.Alpha / 2, df)), 0)
         Dim se, t, p, difference As Double
         ReportSettings.PageLayout.OutputWidth = 13
         StartSection(fit.Mdl, New Double() {0.0#, 0.5, 1.6, 1.4, 1.4, 1.0#, 1.0#, 1.4, 1.4, 1.4})
@@ -54,7 +54,7 @@ Partial Friend NotInheritable Class FitReportWriter2
             If fit.StdErr IsNot Nothing AndAlso k <= fit.StdErr.GetUpperBound(0) Then se = fit.StdErr(k)
             If df > 0 AndAlso se > 0 AndAlso se <> -1.7E+308 Then
                 t = fit.FPT.Beta(k) / se
-                p = 2 * (1 - NormalDistribution.Scale(Math.Abs(t), df))
+                p = 2 * (1 - NormalDistribution.TCdf(Math.Abs(t), df))
             End If
             If other.FPT.Beta IsNot Nothing AndAlso k <= other.FPT.NumParms Then difference = fit.FPT.Beta(k) - other.FPT.Beta(k)
             ReportPrinter.WriteRow(fit.BetaName(k), 0, ValueFormatter.FormatValue(fit.FPT.Beta(k), fit.FmtB), 0, ValueFormatter.FormatValue(se, fit.FmtSb), 0,

@@ -34,7 +34,7 @@ Partial Friend NotInheritable Class GridBuilder
         ValueE = 0.0#
         If lambda * _lineStyle >= ReportSettings.Epsilon AndAlso df2 > 0 Then
             ValueC = Math.Max(Baseline * df2, 0.0#) / (lambda * _lineStyle)
-            ValueE = 1.0# - NormalDistribution.ComputeRatio(ValueC, _lineStyle, df2)
+            ValueE = 1.0# - NormalDistribution.FCdf(ValueC, _lineStyle, df2)
         End If
         ValueF = 0.0#
         If _demands(_sectionIndex) > ReportSettings.Epsilon AndAlso Math.Abs(_capacityMatrix(_rowIndex, _columnIndex)) >= ReportSettings.Epsilon Then
@@ -222,7 +222,7 @@ Failed:
                 ValueFormatter.FormatValue(If(TotalBase > 0, 100.0# * Values(k) / TotalBase, 0.0#), StringTable.GetString(894086)),
                 ValueFormatter.FormatValue(Math.Sqrt(Values(k) / (1.0# + Values(k))), StringTable.GetString(892374)),
                 ValueFormatter.FormatValue(lambda, StringTable.GetString(892374)), ValueFormatter.FormatValue(chiSquare, StringTable.GetString(892374)), df,
-                ValueFormatter.FormatValue(1.0# - NormalDistribution.ComputeLogRatio(chiSquare, df), StringTable.GetString(892374))}, Header)
+                ValueFormatter.FormatValue(1.0# - NormalDistribution.ChiSquareCdf(chiSquare, df), StringTable.GetString(892374))}, Header)
         Next k
         ReportPrinter.WriteBlankLine(Header)
     End Sub

@@ -152,7 +152,7 @@ Partial Friend NotInheritable Class GridBuilder
 				' passes the deviation test whenever the limit is positive.
 				If _centerY >= ReportSettings.Epsilon Then
 					ValueC = _legendWidth / _centerY
-					ValueE = 1.0# - NormalDistribution.ComputeRatio(ValueC, _lineStyle, RowVector(0) - _lineStyle - _sampleCount2 - 1)
+					ValueE = 1.0# - NormalDistribution.FCdf(ValueC, _lineStyle, RowVector(0) - _lineStyle - _sampleCount2 - 1)
 				Else
 					ValueC = 999.0#
 					ValueE = 0.0#

@@ -50,7 +50,7 @@ Partial Module GroupUpdater
                 Dim dVmax As Double = x / (group.Km + x)
                 Dim dKm As Double = -group.Vmax * x / ((group.Km + x) * (group.Km + x))
                 Dim alpha As Double = If(fit.Alpha > 0 AndAlso fit.Alpha < 1, fit.Alpha, 0.05)
-                halfWidth = Math.Abs(NormalDistribution.Difference(alpha / 2, group.MMCnt - 2)) * Math.Sqrt(dVmax * dVmax * group.VarVmax + dKm * dKm * group.VarKm)
+                halfWidth = Math.Abs(NormalDistribution.TQuantile(alpha / 2, group.MMCnt - 2)) * Math.Sqrt(dVmax * dVmax * group.VarVmax + dKm * dKm * group.VarKm)
             End If
         ElseIf fit.FPT.Model1 Is Nothing AndAlso Len(group.Mdl) > 0 Then
             ' A formula model (the general curve fit): its limits from the estimates' covariance

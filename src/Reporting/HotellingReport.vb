@@ -139,7 +139,7 @@ Friend NotInheritable Class HotellingReport
         ProcedureSteps.WriteHeading(New Object() {"Source", "DF", "Sum of Squares", "Mean Square", "F", "Prob", "Prob (GG)", "Prob (HF)", "Prob (LB)"}, HeData)
         If a > 1 Then
             Dim f As Double = betweenSS / (a - 1) / (subjectSS / errorDf)
-            ProcedureSteps.WriteCells(New Object() {betweenName, a - 1, betweenSS, betweenSS / (a - 1), f, 1 - NormalDistribution.ComputeRatio(f, a - 1, errorDf)}, HeData)
+            ProcedureSteps.WriteCells(New Object() {betweenName, a - 1, betweenSS, betweenSS / (a - 1), f, 1 - NormalDistribution.FCdf(f, a - 1, errorDf)}, HeData)
         End If
         ProcedureSteps.WriteCells(New Object() {"Subjects", errorDf, subjectSS, subjectSS / errorDf}, HeData)
         Dim withinErrorDf As Integer = errorDf * (b - 1)
@@ -166,9 +166,9 @@ Friend NotInheritable Class HotellingReport
     ''' <summary>A within-subject term's row: F against the term-by-subjects mean square, and its probability unadjusted and with each epsilon's degrees of freedom.</summary>
     Private Sub WriteWithinTerm(ByVal name As String, ByVal df As Integer, ByVal ss As Double, ByVal errorMS As Double, ByVal errorDf As Integer, ByVal epsilons() As Double)
         Dim f As Double = ss / df / errorMS
-        Dim row As New List(Of Object) From {name, df, ss, ss / df, f, 1 - NormalDistribution.ComputeRatio(f, df, errorDf)}
+        Dim row As New List(Of Object) From {name, df, ss, ss / df, f, 1 - NormalDistribution.FCdf(f, df, errorDf)}
         For Each epsilon As Double In epsilons
-            row.Add(If(epsilon > 0, 1 - NormalDistribution.ComputeRatio(f, df * epsilon, errorDf * epsilon), CObj("")))
+            row.Add(If(epsilon > 0, 1 - NormalDistribution.FCdf(f, df * epsilon, errorDf * epsilon), CObj("")))
         Next epsilon
         ProcedureSteps.WriteCells(row.ToArray(), HeData)
     End Sub

@@ -266,11 +266,11 @@ Module HypothesisCalculator
                 StoreNormal(ScoreStatistic(0, cells(1), cells(2), cells(3), cells(4), 0), 1, rows)
                 Dim z As Double = (p1 - p2) / Math.Sqrt(pooled * (1 - pooled) * (1 / n1 + 1 / n2))
                 rows(4).Ts = z * z
-                rows(4).Prob = 1 - NormalDistribution.ComputeLogRatio(rows(4).Ts, 1)
+                rows(4).Prob = 1 - NormalDistribution.ChiSquareCdf(rows(4).Ts, 1)
             Case 5
                 Dim yates As Double = (Math.Abs(cells(1) * cells(4) - cells(2) * cells(3)) - (n1 + n2) / 2) ^ 2 * (n1 + n2) / (n1 * n2 * (cells(1) + cells(3)) * (cells(2) + cells(4)))
                 rows(5).Ts = yates
-                rows(5).Prob = 1 - NormalDistribution.ComputeLogRatio(yates, 1)
+                rows(5).Prob = 1 - NormalDistribution.ChiSquareCdf(yates, 1)
                 Dim z As Double = ScoreStatistic(1, cells(1), cells(2), cells(3), cells(4), 0)
                 rows(8).Ts = z : rows(8).Prob = NormalTail(z, 0)
                 rows(6).Ts = z : rows(6).Prob = NormalTail(z, -1)
@@ -282,7 +282,7 @@ Module HypothesisCalculator
                     If cells(k) > 0 Then g += 2 * cells(k) * Math.Log(cells(k) / expected)
                 Next
                 rows(9).Ts = g
-                rows(9).Prob = 1 - NormalDistribution.ComputeLogRatio(g, 1)
+                rows(9).Prob = 1 - NormalDistribution.ChiSquareCdf(g, 1)
             Case 13
                 StoreNormal(ScoreStatistic(103, cells(1), cells(2), cells(3), cells(4), 0), 13, rows)
             Case 16, 24

@@ -163,7 +163,7 @@ Partial Module HypothesisTests
         ' when FProb < Alpha and 2 when it is not.
         If numGroups > 1 Then
             result.FRatio = KO_renamed
-            result.FProb = 1 - NormalDistribution.ComputeLogRatio(result.FRatio, numGroups - 1)  '042304
+            result.FProb = 1 - NormalDistribution.ChiSquareCdf(result.FRatio, numGroups - 1)  '042304
 
             If result.FProb < result.Alpha Then
                 result.Faccept = 3

@@ -344,7 +344,7 @@ Partial Module HypothesisTests
         If df > 500.0# Then df = 500.0#
         ' Alpha is halved for a two-sided interval. Abs makes the multiplier positive whichever
         ' tail the quantile is returned for.
-        meanInfo.TAlpha = Math.Abs(NormalDistribution.Difference(meanInfo.Alpha / 2.0#, df))
+        meanInfo.TAlpha = Math.Abs(NormalDistribution.TQuantile(meanInfo.Alpha / 2.0#, df))
         meanInfo.LCL = meanInfo.Mean - meanInfo.TAlpha * meanInfo.SE
         meanInfo.UCL = meanInfo.Mean + meanInfo.TAlpha * meanInfo.SE
     End Sub
@@ -473,7 +473,7 @@ Partial Module HypothesisTests
         ' 1 and Faccept 2.
         If correction <> 0.0# Then
             result.FRatio = statistic / correction
-            result.FProb = 1.0# - NormalDistribution.ComputeLogRatio(result.FRatio, groups - 1.0#)
+            result.FProb = 1.0# - NormalDistribution.ChiSquareCdf(result.FRatio, groups - 1.0#)
             If result.FProb < result.Alpha Then
                 result.Faccept = 3
             Else
@@ -602,7 +602,7 @@ Partial Module HypothesisTests
         ' *           ----------------------------------------------------------------
         If (denominator > 0.0#) And (groupsUsed > 1) Then
             result.FRatio = numerator / denominator
-            result.FProb = 1.0# - NormalDistribution.ComputeRatio(result.FRatio, CDbl(groupsUsed - 1), total - groupsUsed)
+            result.FProb = 1.0# - NormalDistribution.FCdf(result.FRatio, CDbl(groupsUsed - 1), total - groupsUsed)
             If result.FProb < result.Alpha Then
                 result.Faccept = 3
             Else
@@ -701,7 +701,7 @@ Done:
         ' *           ----------------------------------------------------------------
         If (denominator > 0.0#) And (groupsUsed > 1) Then
             result.FRatio = numerator / denominator
-            result.FProb = 1.0# - NormalDistribution.ComputeRatio(result.FRatio, CDbl(groupsUsed - 1), total - groupsUsed)
+            result.FProb = 1.0# - NormalDistribution.FCdf(result.FRatio, CDbl(groupsUsed - 1), total - groupsUsed)
             If result.FProb < result.Alpha Then
                 result.Faccept = 3
             Else

@@ -61,7 +61,7 @@ Friend NotInheritable Class ItemAnalysisReport
         Dim prob As Double = CellWriter.MissingValue
         If count * successes - rowSquares > 0 Then
             q = (count - 1) * (count * columnSquares - successes * successes) / (count * successes - rowSquares)
-            prob = 1 - NormalDistribution.ComputeLogRatio(q, count - 1)
+            prob = 1 - NormalDistribution.ChiSquareCdf(q, count - 1)
         End If
 
         ProcedureSteps.BeginReport(panel, HeData, Rulers)

@@ -218,7 +218,7 @@ Namespace Reporting
                 LSM.T = LSM.Mean / LSM.SE
                 ' Two-sided level: the lower tail at -|T| plus the upper tail above |T|, both with
                 ' DenDF degrees of freedom.
-                LSM.ProbLevel = NormalDistribution.Scale(-Math.Abs(LSM.T), LSM.DenDF) + (1 - NormalDistribution.Scale(Math.Abs(LSM.T), LSM.DenDF))
+                LSM.ProbLevel = NormalDistribution.TCdf(-Math.Abs(LSM.T), LSM.DenDF) + (1 - NormalDistribution.TCdf(Math.Abs(LSM.T), LSM.DenDF))
             Else
                 LSM.UCL = -1.7000000000000000000000000000000000000000000E308
                 LSM.LCL = -1.7000000000000000000000000000000000000000000E308
@@ -300,7 +300,7 @@ Namespace Reporting
                                             Continue For
                                         Case CategoryModels.AdjustmentMethod.TukeyKramer
                                             'Tukey-Kramer probabilities
-                                            .Adjusted.ProbLevel = NormalDistribution.AdjustThreshold(Math.Abs(.Adjusted.T) * Math.Sqrt(2), MC.NumContrast, .Adjusted.DenDF)
+                                            .Adjusted.ProbLevel = NormalDistribution.RangeUpperTailProbability(Math.Abs(.Adjusted.T) * Math.Sqrt(2), MC.NumContrast, .Adjusted.DenDF)
                                             'Tukey-Kramer critical value
                                             .Adjusted.T = NormalDistribution.RangeQuantile(MLModel.ConfLevel, MC.NumContrast, .Adjusted.DenDF) / Math.Sqrt(2)
                                             'Tukey-Kramer LCL and UCL
@@ -308,7 +308,7 @@ Namespace Reporting
                                             .Adjusted.UCL = .Adjusted.Mean + Math.Abs(.Adjusted.T) * .Adjusted.SE
                                         Case CategoryModels.AdjustmentMethod.Scheffe
                                             'Scheffe probabilities
-                                            .Adjusted.ProbLevel = 1 - NormalDistribution.ComputeRatio((.Adjusted.T ^ 2) / (MC.NumContrast - 1), MC.NumContrast - 1, .Adjusted.DenDF)
+                                            .Adjusted.ProbLevel = 1 - NormalDistribution.FCdf((.Adjusted.T ^ 2) / (MC.NumContrast - 1), MC.NumContrast - 1, .Adjusted.DenDF)
                                             'Scheffe critical value
                                             .Adjusted.T = Math.Sqrt((MC.NumContrast - 1) * Math.Abs(NormalDistribution.FQuantile(MLModel.ConfLevel, (MC.NumContrast - 1), .Adjusted.DenDF)))
                                             'Scheffe LCL and UCL
@@ -318,7 +318,7 @@ Namespace Reporting
                                             'Bonferroni probabilities
                                             .Adjusted.ProbLevel = Math.Min(.Adjusted.ProbLevel * MC.NLSDiff, 1)
                                             'Bonferroni critical value
-                                            .Adjusted.T = NormalDistribution.Difference((1 - MLModel.ConfLevel) / 2 / MC.NLSDiff, .Adjusted.DenDF)
+                                            .Adjusted.T = NormalDistribution.TQuantile((1 - MLModel.ConfLevel) / 2 / MC.NLSDiff, .Adjusted.DenDF)
                                             'Bonferroni LCL and UCL
                                             .Adjusted.LCL = .Adjusted.Mean - Math.Abs(.Adjusted.T) * .Adjusted.SE
                                             .Adjusted.UCL = .Adjusted.Mean + Math.Abs(.Adjusted.T) * .Adjusted.SE
@@ -326,7 +326,7 @@ Namespace Reporting
                                             'Sidak probabilities
                                             .Adjusted.ProbLevel = 1 - Math.Pow(1 - .Adjusted.ProbLevel, MC.NLSDiff)
                                             'Sidak critical value
-                                            .Adjusted.T = NormalDistribution.Difference((1 - Math.Pow(MLModel.ConfLevel, 1 / MC.NLSDiff)) / 2, .Adjusted.DenDF)
+                                            .Adjusted.T = NormalDistribution.TQuantile((1 - Math.Pow(MLModel.ConfLevel, 1 / MC.NLSDiff)) / 2, .Adjusted.DenDF)
                                             'Sidak LCL and UCL
                                             .Adjusted.LCL = .Adjusted.Mean - Math.Abs(.Adjusted.T) * .Adjusted.SE
                                             .Adjusted.UCL = .Adjusted.Mean + Math.Abs(.Adjusted.T) * .Adjusted.SE
@@ -388,10 +388,10 @@ Namespace Reporting
                             ' two-sided value.
                             Select Case AltHypoth
                                 Case FENBEFEN.Enums._AlternativeHypo.LessThan
-                                    .Unadjusted.ProbLevel = NormalDistribution.Scale(.Unadjusted.T, .Unadjusted.DenDF)
+                                    .Unadjusted.ProbLevel = NormalDistribution.TCdf(.Unadjusted.T, .Unadjusted.DenDF)
 
                                 Case FENBEFEN.Enums._AlternativeHypo.GreaterThan
-                                    .Unadjusted.ProbLevel = 1 - NormalDistribution.Scale(.Unadjusted.T, .Unadjusted.DenDF)
+                                    .Unadjusted.ProbLevel = 1 - NormalDistribution.TCdf(.Unadjusted.T, .Unadjusted.DenDF)
 
                             End Select
                         End With
@@ -432,7 +432,7 @@ Namespace Reporting
                                                     'Bonferroni probabilities
                                                     .Adjusted.ProbLevel = Math.Min(.Adjusted.ProbLevel * MC.NCtrlDiff, 1)
                                                     'Bonferroni critical value
-                                                    .Adjusted.T = NormalDistribution.Difference((1 - MLModel.ConfLevel) / 2 / MC.NCtrlDiff, .Adjusted.DenDF)
+                                                    .Adjusted.T = NormalDistribution.TQuantile((1 - MLModel.ConfLevel) / 2 / MC.NCtrlDiff, .Adjusted.DenDF)
                                                     'Bonferroni LCL and UCL
                                                     .Adjusted.LCL = .Adjusted.Mean - Math.Abs(.Adjusted.T) * .Adjusted.SE
                                                     .Adjusted.UCL = .Adjusted.Mean + Math.Abs(.Adjusted.T) * .Adjusted.SE
@@ -442,12 +442,12 @@ Namespace Reporting
                                                     ' ConfLevel)/m in one tail. With 3 comparisons this
                                                     ' is 0.0167, against 0.00833 per tail when
                                                     ' two-sided.
-                                                    .Adjusted.T = NormalDistribution.Difference((1 - MLModel.ConfLevel) / MC.NCtrlDiff, .Adjusted.DenDF)
+                                                    .Adjusted.T = NormalDistribution.TQuantile((1 - MLModel.ConfLevel) / MC.NCtrlDiff, .Adjusted.DenDF)
                                                     .Adjusted.LCL = -1.7000000000000000000000000000000000000000000E308
                                                     .Adjusted.UCL = .Adjusted.Mean + Math.Abs(.Adjusted.T) * .Adjusted.SE
                                                 Case FENBEFEN.Enums._AlternativeHypo.GreaterThan
                                                     .Adjusted.ProbLevel = Math.Min(.Adjusted.ProbLevel * MC.NCtrlDiff, 1)
-                                                    .Adjusted.T = NormalDistribution.Difference((1 - MLModel.ConfLevel) / MC.NCtrlDiff, .Adjusted.DenDF)
+                                                    .Adjusted.T = NormalDistribution.TQuantile((1 - MLModel.ConfLevel) / MC.NCtrlDiff, .Adjusted.DenDF)
                                                     .Adjusted.LCL = .Adjusted.Mean - Math.Abs(.Adjusted.T) * .Adjusted.SE
                                                     .Adjusted.UCL = -1.7000000000000000000000000000000000000000000E308
                                             End Select
@@ -456,11 +456,11 @@ Namespace Reporting
                                         Case CategoryModels.BlockKind.Standard
                                             Select Case AltHypoth
                                                 Case FENBEFEN.Enums._AlternativeHypo.LessThan
-                                                    .Adjusted.T = NormalDistribution.Difference(1 - MLModel.ConfLevel, .Adjusted.DenDF)
+                                                    .Adjusted.T = NormalDistribution.TQuantile(1 - MLModel.ConfLevel, .Adjusted.DenDF)
                                                     .Adjusted.LCL = -1.7000000000000000000000000000000000000000000E308
                                                     .Adjusted.UCL = .Adjusted.Mean + Math.Abs(.Adjusted.T) * .Adjusted.SE
                                                 Case FENBEFEN.Enums._AlternativeHypo.GreaterThan
-                                                    .Adjusted.T = NormalDistribution.Difference(1 - MLModel.ConfLevel, .Adjusted.DenDF)
+                                                    .Adjusted.T = NormalDistribution.TQuantile(1 - MLModel.ConfLevel, .Adjusted.DenDF)
                                                     .Adjusted.LCL = .Adjusted.Mean - Math.Abs(.Adjusted.T) * .Adjusted.SE
                                                     .Adjusted.UCL = -1.7000000000000000000000000000000000000000000E308
                                             End Select
@@ -469,12 +469,12 @@ Namespace Reporting
                             Else
                                 Select Case AltHypoth
                                     Case FENBEFEN.Enums._AlternativeHypo.LessThan
-                                        .Adjusted.T = NormalDistribution.Difference(1 - MLModel.ConfLevel, .Adjusted.DenDF)
+                                        .Adjusted.T = NormalDistribution.TQuantile(1 - MLModel.ConfLevel, .Adjusted.DenDF)
                                         .Adjusted.LCL = -1.7000000000000000000000000000000000000000000E308
                                         .Adjusted.UCL = .Adjusted.Mean + Math.Abs(.Adjusted.T) * .Adjusted.SE
 
                                     Case FENBEFEN.Enums._AlternativeHypo.GreaterThan
-                                        .Adjusted.T = NormalDistribution.Difference(1 - MLModel.ConfLevel, .Adjusted.DenDF)
+                                        .Adjusted.T = NormalDistribution.TQuantile(1 - MLModel.ConfLevel, .Adjusted.DenDF)
                                         .Adjusted.LCL = .Adjusted.Mean - Math.Abs(.Adjusted.T) * .Adjusted.SE
                                         .Adjusted.UCL = -1.7000000000000000000000000000000000000000000E308
 
@@ -794,7 +794,7 @@ Namespace Reporting
             Dim Wt As Double = (NumGroups - 1) / NumGroups
 
             ProbRange = 1 - NormalDistribution.RangeProbability(Math.Abs(Stat) * Math.Sqrt(2), NumMeans, DF)
-            ProbF = 1 - NormalDistribution.ComputeRatio(Stat ^ 2, 1, DF) ^ NumGroups
+            ProbF = 1 - NormalDistribution.FCdf(Stat ^ 2, 1, DF) ^ NumGroups
             Return Wt * ProbRange + (1 - Wt) * ProbF
         End Function
 

@@ -1133,7 +1133,7 @@ Namespace Reporting
 					Tdenom = Math.Abs(Tval)
 					' This is a two-sided p-value: |t| goes in and twice the upper tail comes out.
 					' Values below zero from rounding are clipped to zero.
-					Cp = 2.0# * (1.0# - NormalDistribution.Scale(Tdenom, mr.df))
+					Cp = 2.0# * (1.0# - NormalDistribution.TCdf(Tdenom, mr.df))
 					If Cp < 0.0# Then Cp = 0.0#
 				Else
 					' -1.7E+308 is stored in place of a statistic that could not be computed; it
@@ -1152,7 +1152,7 @@ Namespace Reporting
 			If mr.df > 0.0# Then
 				' This is the critical value for the confidence limits. ConfLevel 0.95 asks for
 				' the 0.025 point, and Abs keeps the result positive.
-				mr.TTValue = Math.Abs(NormalDistribution.Difference((1.0# - mr.ConfLevel) / 2.0#, mr.df))
+				mr.TTValue = Math.Abs(NormalDistribution.TQuantile((1.0# - mr.ConfLevel) / 2.0#, mr.df))
 			Else
 				mr.TTValue = 0.0#
 			End If
@@ -1191,7 +1191,7 @@ Namespace Reporting
 					' t 2 and SE 1.
 					Tval = Math.Sqrt(SSPart / mr.Si) * Math.Sign(mr.Mat.Beta(j))
 					Tdenom = Math.Abs(Tval)
-					Cp = 2.0# * (1.0# - NormalDistribution.Scale(Tdenom, mr.df))
+					Cp = 2.0# * (1.0# - NormalDistribution.TCdf(Tdenom, mr.df))
 					If Cp < 0.0# Then Cp = 0.0#
 					mr.Mat.TvBeta(j) = Tval
 					mr.Mat.TpBeta(j) = Cp
@@ -1296,7 +1296,7 @@ Namespace Reporting
 			If mr.DFe > 0.0# Then mr.RBar = 1.0# - (1.0# - mr.RSquare) * (mr.N - 1.0#) / mr.DFe Else mr.RBar = 0.0#
 			If mr.RBar < 0.0# Then mr.RBar = 0.0#
 			If mr.MSError > 0.0# Then mr.FRatio = mr.MSModel / mr.MSError Else mr.FRatio = 0.0#
-			mr.FFProb = 1.0# - NormalDistribution.ComputeRatio(mr.FRatio, (mr.NAX), (mr.DFe))
+			mr.FFProb = 1.0# - NormalDistribution.FCdf(mr.FRatio, (mr.NAX), (mr.DFe))
 		End Sub
 		''' <summary>
 		''' Writes Numl rows into CM, which must already be at least Numl by Numl. The row at

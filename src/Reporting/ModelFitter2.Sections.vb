@@ -80,7 +80,7 @@ Partial Friend NotInheritable Class ModelFitter2
             If DegreesFree > 0 Then
                 ' The absolute value keeps the lower limit below the upper limit for a
                 ' non-negative standard error.
-                EstimatedError = System.Math.Abs(NormalDistribution.Difference(FitParameters.FPT.Alpha / 2, DegreesFree))
+                EstimatedError = System.Math.Abs(NormalDistribution.TQuantile(FitParameters.FPT.Alpha / 2, DegreesFree))
             Else
                 EstimatedError = 0
             End If
@@ -102,7 +102,7 @@ Partial Friend NotInheritable Class ModelFitter2
                     If JacobianColumn(ParamIndex) > 0 Then
                         ' Beta 2.5 over standard error 0.5 gives a t-value of 5.
                         Pvalue = FitParameters.FPT.Beta(ParamIndex) / JacobianColumn(ParamIndex)
-                        PrValue = 2 * (1 - NormalDistribution.Scale(System.Math.Abs(Pvalue), DegreesFree))
+                        PrValue = 2 * (1 - NormalDistribution.TCdf(System.Math.Abs(Pvalue), DegreesFree))
                     End If
                 End If
                 ReportPrinter.WriteRow(TermLabels(ParamIndex), 0, FitParameters.FPT.Beta(ParamIndex), OutputMode, JacobianColumn(ParamIndex), OutputMode, Pvalue, OutputMode, PrValue, OutputMode, ScratchObject(1), OutputMode, ScratchObject(2), OutputMode, ReportWriter)

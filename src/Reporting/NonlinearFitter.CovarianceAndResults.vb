@@ -78,7 +78,7 @@ Namespace Reporting
       ' These degrees of freedom leave out ConstraintCount, unlike the variance above.
       ExtraObservationCount = ObservationTotal - ParameterCount
       If ExtraObservationCount > 0 Then
-        ConfidenceHalfWidth = Math.Abs(NormalDistribution.Difference(ConfidenceLevel / 2, ExtraObservationCount))
+        ConfidenceHalfWidth = Math.Abs(NormalDistribution.TQuantile(ConfidenceLevel / 2, ExtraObservationCount))
       Else
         ' With no spare observations, the limits collapse onto the predicted value.
         ConfidenceHalfWidth = 0

@@ -88,7 +88,7 @@ Module NormalDistribution
 #Region "Chi-square, gamma and beta"
 
     ''' <summary>Chi-square distribution function at x with df degrees of freedom.</summary>
-    Function ComputeLogRatio(ByVal x As Double, ByVal df As Double) As Double
+    Function ChiSquareCdf(ByVal x As Double, ByVal df As Double) As Double
         If x <= 0 Then Return 0
         Return Dist.ChiSquared.CDF(df, x)
     End Function
@@ -157,38 +157,38 @@ Module NormalDistribution
     ''' F distribution function at f with df1 and df2 degrees of freedom; 1 without degrees of
     ''' freedom (the ratio of a variance to none, which the two-sample tests give as 99999^2).
     ''' </summary>
-    Function ComputeRatio(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
+    Function FCdf(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
         If f <= 0 Then Return 0
         If df1 <= 0 OrElse df2 <= 0 Then Return 1
         Return Dist.FisherSnedecor.CDF(df1, df2, f)
     End Function
 
     Function FProbability(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
-        Return ComputeRatio(f, df1, df2)
+        Return FCdf(f, df1, df2)
     End Function
 
     Function FDist(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
-        Return ComputeRatio(f, df1, df2)
+        Return FCdf(f, df1, df2)
     End Function
 
     Function FTstProb(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
-        Return ComputeRatio(f, df1, df2)
+        Return FCdf(f, df1, df2)
     End Function
 
     Function cdfF(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
-        Return ComputeRatio(f, df1, df2)
+        Return FCdf(f, df1, df2)
     End Function
 
     Function NFCDF(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
-        Return ComputeRatio(f, df1, df2)
+        Return FCdf(f, df1, df2)
     End Function
 
     Function FDistribution(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
-        Return ComputeRatio(f, df1, df2)
+        Return FCdf(f, df1, df2)
     End Function
 
     Function FProb(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
-        Return ComputeRatio(f, df1, df2)
+        Return FCdf(f, df1, df2)
     End Function
 
     ''' <summary>F quantile at the lower-tail probability p.</summary>
@@ -246,7 +246,7 @@ Module NormalDistribution
     ''' </summary>
     Function NoncentralFProb(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double, ByVal lambda As Double) As Double
         If f <= 0 Then Return 0
-        If lambda <= 0 Then Return ComputeRatio(f, df1, df2)
+        If lambda <= 0 Then Return FCdf(f, df1, df2)
         Dim x As Double = df1 * f / (df1 * f + df2)
         Dim half As Double = lambda / 2
         ' Start at the largest Poisson weight and sum outward both ways.
@@ -313,58 +313,54 @@ Module NormalDistribution
 #Region "Student's t"
 
     ''' <summary>t distribution function at t with df degrees of freedom.</summary>
-    Function Scale(ByVal t As Double, ByVal df As Double) As Double
+    Function TCdf(ByVal t As Double, ByVal df As Double) As Double
         Return Dist.StudentT.CDF(0, 1, df, t)
     End Function
 
     Function cdfT(ByVal t As Double, ByVal df As Double) As Double
-        Return Scale(t, df)
+        Return TCdf(t, df)
     End Function
 
     Function Tdist(ByVal t As Double, ByVal df As Double) As Double
-        Return Scale(t, df)
+        Return TCdf(t, df)
     End Function
 
     Function TDistributionCdf(ByVal t As Double, ByVal df As Double) As Double
-        Return Scale(t, df)
+        Return TCdf(t, df)
     End Function
 
     Function Tprob(ByVal t As Double, ByVal df As Double) As Double
-        Return Scale(t, df)
+        Return TCdf(t, df)
     End Function
 
     Function StudTProb(ByVal t As Double, ByVal df As Double) As Double
-        Return Scale(t, df)
+        Return TCdf(t, df)
     End Function
 
     ''' <summary>t quantile at the lower-tail probability p; missing (-1.7E+308) without degrees of freedom.</summary>
-    Function Difference(ByVal p As Double, ByVal df As Double) As Double
+    Function TQuantile(ByVal p As Double, ByVal df As Double) As Double
         If df <= 0 Then Return -1.7E+308
         Return Dist.StudentT.InvCDF(0, 1, df, p)
     End Function
 
     Function InvTDist(ByVal p As Double, ByVal df As Double) As Double
-        Return Difference(p, df)
+        Return TQuantile(p, df)
     End Function
 
     Function invcdfT(ByVal p As Double, ByVal df As Double) As Double
-        Return Difference(p, df)
+        Return TQuantile(p, df)
     End Function
 
     Function TCrit(ByVal p As Double, ByVal df As Double) As Double
-        Return Difference(p, df)
+        Return TQuantile(p, df)
     End Function
 
     Function StudentTCrit(ByVal p As Double, ByVal df As Double) As Double
-        Return Difference(p, df)
+        Return TQuantile(p, df)
     End Function
 
     Function InverseT(ByVal p As Double, ByVal df As Double) As Double
-        Return Difference(p, df)
-    End Function
-
-    Function TQuantile(ByVal p As Double, ByVal df As Double) As Double
-        Return Difference(p, df)
+        Return TQuantile(p, df)
     End Function
 
     ''' <summary>
@@ -424,13 +420,13 @@ Module NormalDistribution
         Dim critical As Double
         Select Case tail
             Case 1
-                critical = Difference(alpha, df)
+                critical = TQuantile(alpha, df)
                 Return NoncentralTCdf(critical, df, t)
             Case 2
-                critical = Difference(1 - alpha, df)
+                critical = TQuantile(1 - alpha, df)
                 Return 1 - NoncentralTCdf(critical, df, t)
             Case Else
-                critical = Difference(1 - alpha / 2, df)
+                critical = TQuantile(1 - alpha / 2, df)
                 Return 1 - NoncentralTCdf(critical, df, t) + NoncentralTCdf(-critical, df, t)
         End Select
     End Function
@@ -535,7 +531,7 @@ Module NormalDistribution
     End Function
 
     ''' <summary>Upper-tail probability of the studentized range, P(Q &gt; q).</summary>
-    Function AdjustThreshold(ByVal q As Double, ByVal k As Double, ByVal df As Double) As Double
+    Function RangeUpperTailProbability(ByVal q As Double, ByVal k As Double, ByVal df As Double) As Double
         Return 1 - RangeProbability(q, k, df)
     End Function
 

@@ -74,7 +74,7 @@ Partial Module OddsRatioCalculator
         .mi = .mi + .mi
         ' The same call with 1 degree of freedom gives the Pearson chi-square p-value in
         ' ComputeChiSquare.
-        .p2mi = 1 - NormalDistribution.ComputeLogRatio(.mi, 1)
+        .p2mi = 1 - NormalDistribution.ChiSquareCdf(.mi, 1)
       Else
         .p2mi = -1.7E+308
         .mi = -1.7E+308
@@ -132,7 +132,7 @@ Partial Module OddsRatioCalculator
       Test.Chi2 = (A * D - B * C) ^ 2
       Test.Chi2 = Test.Chi2 * Total / (Row1 * Row2 * Col1 * Col2)
       Dim P1, P2 As Double
-      Test.ProbLevel = 1 - NormalDistribution.ComputeLogRatio(Test.Chi2, 1)
+      Test.ProbLevel = 1 - NormalDistribution.ChiSquareCdf(Test.Chi2, 1)
       ' Test.Alpha must be set by the caller. Independence is rejected when the p-value is at or
       ' below Alpha.
       If Test.ProbLevel <= Test.Alpha Then

@@ -356,7 +356,7 @@ Module ProcedureSteps
             {"Roy's largest root", roots(0), roots(0) * (errorDf - r + q) / r, r, errorDf - r + q}}
         For k As Integer = 0 To 3
             WriteCells(New Object() {If(k = 0, effect, ""), rows(k, 0), ValueFormatter.FormatValue(CDbl(rows(k, 1)), valueFormat), ValueFormatter.FormatValue(CDbl(rows(k, 2)), valueFormat), rows(k, 3), rows(k, 4),
-                ValueFormatter.FormatValue(1 - NormalDistribution.ComputeRatio(CDbl(rows(k, 2)), CDbl(rows(k, 3)), CDbl(rows(k, 4))), valueFormat)}, he)
+                ValueFormatter.FormatValue(1 - NormalDistribution.FCdf(CDbl(rows(k, 2)), CDbl(rows(k, 3)), CDbl(rows(k, 4))), valueFormat)}, he)
         Next k
     End Sub
 

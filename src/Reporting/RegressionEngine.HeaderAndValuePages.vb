@@ -141,7 +141,7 @@ Partial Friend NotInheritable Class RegressionEngine
             ' The two-sided margin uses Alpha/2 (0.05 gives 0.025) with the residual degrees of
             ' freedom. Abs keeps the margin non-negative, so the lower limit never exceeds the
             ' upper one.
-            Margin = Math.Abs(NormalDistribution.Difference(PlotParms.Alpha / 2, ResidualDf))
+            Margin = Math.Abs(NormalDistribution.TQuantile(PlotParms.Alpha / 2, ResidualDf))
         Else
             Margin = 0
         End If

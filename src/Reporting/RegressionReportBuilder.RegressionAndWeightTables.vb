@@ -31,9 +31,9 @@ Partial Friend NotInheritable Class RegressionReportBuilder
 		Variance = StdError / DegreesOfFreedom
 		MeanValue = SumOfSquares / SampleSize
 		Ratio = MeanValue / Variance
-		' The printed probability is one minus the ComputeRatio result for this F-ratio with
+		' The printed probability is one minus the FCdf result for this F-ratio with
 		' SampleSize and DegreesOfFreedom.
-		Residual = 1 - NormalDistribution.ComputeRatio(Ratio, SampleSize, DegreesOfFreedom)
+		Residual = 1 - NormalDistribution.FCdf(Ratio, SampleSize, DegreesOfFreedom)
 		' A mean within Epsilon of zero would inflate the ratio, so the coefficient of variation
 		' is reported as 0 instead.
 		If Math.Abs(ColumnMeans(TargetIndex)) > ReportSettings.Epsilon Then

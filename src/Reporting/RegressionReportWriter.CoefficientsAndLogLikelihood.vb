@@ -84,7 +84,7 @@ Namespace Reporting
                         ' Example: Beta 0.5 and standard error 0.25 give T0 = 2 and TP = 4.
                         TP = T0 * T0
 
-                        P2 = 1 - NormalDistribution.ComputeLogRatio(TP, 1)
+                        P2 = 1 - NormalDistribution.ChiSquareCdf(TP, 1)
                         ' Limits are Beta plus or minus ZAlpha times the standard error. With
                         ' ZAlpha 1.96, 0.5 plus or minus 0.49 gives 0.01 to 0.99.
                         RowValues(6) = ValueFormatter.FormatValue(SM.Beta(I) - Sys.ZAlpha * MSE, NumberFormats(1))

@@ -184,7 +184,7 @@ Partial Friend NotInheritable Class RegressionReportWriter
                     ' Math.Abs keeps the statistic non-negative whichever log-likelihood is
                     ' larger.
                     ZVal = 2 * Math.Abs(d.Model.Terms(i).LogLike - d.LogLike)
-                    P = 1 - NormalDistribution.ComputeLogRatio(ZVal, CurrentDf)
+                    P = 1 - NormalDistribution.ChiSquareCdf(ZVal, CurrentDf)
                     RowValues(4) = ValueFormatter.FormatValue(ZVal, NumberFormats(3))
                     RowValues(5) = ValueFormatter.FormatValue(P, NumberFormats(5))
                 End If

@@ -406,7 +406,7 @@ Module RegressionReports
                     temp = GP(e).Alpha / 2.0
                     ' The call is given Alpha / 2. For Alpha = 0.05 that is 0.025, and the column
                     ' heading reads 95.
-                    temp = NormalDistribution.Difference(temp, temp2)
+                    temp = NormalDistribution.TQuantile(temp, temp2)
                     ' A non-negative multiplier keeps bh(3) as the lower and bh(4) as the upper
                     ' limit. For example, Beta 10, StdErr 2 and a multiplier of 2.0 give 6 and 14.
                     temp = Math.Abs(temp)
@@ -809,7 +809,7 @@ Module RegressionReports
                             Ftest = SSModel / MSE
                             ' One minus the returned value is reported as the upper-tail
                             ' probability of F.
-                            Pval = 1.0 - NormalDistribution.ComputeRatio(Ftest, NParms, SubS1)
+                            Pval = 1.0 - NormalDistribution.FCdf(Ftest, NParms, SubS1)
                         End If
                     End If
                 End If

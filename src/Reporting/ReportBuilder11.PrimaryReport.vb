@@ -60,7 +60,7 @@ Partial Friend NotInheritable Class ReportBuilder11
                     ' _rowIndex2. For example, Sqr2 = 0.4, k = 2, N = 30 and NoInt = 0 give df =
                     ' 27, so F = (0.4/2)/(0.6/27) = 9.0.
                     _partialF = (_regressionResult.Mat.Sqr2(_rowIndex) / _minimumY) / ((1 - _regressionResult.Mat.Sqr2(_rowIndex)) / _residualDf)
-                    _partialPValue = 1 - NormalDistribution.ComputeRatio(_partialF, _minimumY, _residualDf)
+                    _partialPValue = 1 - NormalDistribution.FCdf(_partialF, _minimumY, _residualDf)
                 End If
             End If
             If _maximumY > 0 AndAlso _errorDf > 0 Then
@@ -69,7 +69,7 @@ Partial Friend NotInheritable Class ReportBuilder11
                     ' predictors. For example, RSquare = 0.6, Sqr2 = 0.4, NAX = 5, k = 2 and DFe =
                     ' 24 give F = (0.2/3)/(0.4/24) = 4.0.
                     _rSquareF = ((_regressionResult.RSquare - _regressionResult.Mat.Sqr2(_rowIndex)) / _maximumY) / ((1 - _regressionResult.RSquare) / _errorDf)
-                    _rSquarePValue = 1 - NormalDistribution.ComputeRatio(_rSquareF, _maximumY, _errorDf)
+                    _rSquarePValue = 1 - NormalDistribution.FCdf(_rSquareF, _maximumY, _errorDf)
                 End If
             End If
 

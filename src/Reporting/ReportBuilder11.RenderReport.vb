@@ -102,7 +102,7 @@ Namespace Reporting
 					_coefficient = _offsetX / _minimumX
 					If (_regressionResult.MSError > 0) Then
 						_marginSize = _coefficient / _regressionResult.MSError
-						_originY = 1 - NormalDistribution.ComputeRatio(_marginSize, _minimumX, _regressionResult.DFe)
+						_originY = 1 - NormalDistribution.FCdf(_marginSize, _minimumX, _regressionResult.DFe)
 						If (_regressionResult.DFe > 0) Then
 							Me._criticalValue = NormalDistribution.InverseFDistribution(1 - _regressionResult.AlphaTests, _minimumX, _regressionResult.DFe)
 							' Power is the chance that a noncentral F exceeds the critical value,

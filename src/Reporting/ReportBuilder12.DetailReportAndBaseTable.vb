@@ -152,7 +152,7 @@ Namespace Reporting
 
                     ' The probability column shows 1 minus the value returned, not the value
                     ' itself.
-                    _expectedCount = 1 - NormalDistribution.ComputeLogRatio(_effectSize, _degreesOfFreedom)
+                    _expectedCount = 1 - NormalDistribution.ChiSquareCdf(_effectSize, _degreesOfFreedom)
                     _rowValues(4) = ValueFormatter.FormatValue(_effectSize, XFormat)
                     _rowValues(5) = ValueFormatter.FormatValue(_expectedCount, YFormat)
                 ElseIf _columnTotal = _dataSet.ReportData.NumTerms + 1 Then
@@ -172,7 +172,7 @@ Namespace Reporting
                     _rowValues(2) = _degreesOfFreedom
                     _rowValues(3) = ValueFormatter.FormatValue(-2 * _dataSet.ReportData.Terms(_columnTotal).LogLike, XFormat)
                     _effectSize = 2 * Math.Abs(_dataSet.ReportData.Terms(_columnTotal).LogLike - _dataSet.LKDevI)
-                    _expectedCount = 1 - NormalDistribution.ComputeLogRatio(_effectSize, _degreesOfFreedom)
+                    _expectedCount = 1 - NormalDistribution.ChiSquareCdf(_effectSize, _degreesOfFreedom)
                     _rowValues(4) = ValueFormatter.FormatValue(_effectSize, XFormat)
                     _rowValues(5) = ValueFormatter.FormatValue(_expectedCount, YFormat)
                 End If

@@ -61,8 +61,8 @@ Namespace Reporting
             ReportPrinter.ApplyFormatting(_sheet, 0, 0)
 
             MaxEffect = Data.Kappa - _subModel.NumActiveXs
-            FourthMoment = 1.0 - NormalDistribution.ComputeLogRatio(Data.Mean, MaxEffect)
-            ThirdMoment = 1.0 - NormalDistribution.ComputeLogRatio(Data.Threshold + Data.Threshold, MaxEffect)
+            FourthMoment = 1.0 - NormalDistribution.ChiSquareCdf(Data.Mean, MaxEffect)
+            ThirdMoment = 1.0 - NormalDistribution.ChiSquareCdf(Data.Threshold + Data.Threshold, MaxEffect)
 
             ReportPrinter.WriteCells(StringTable.GetString(803074), 0, Data.Kappa - _subModel.NumActiveXs, OutputFlags, ValueFormatter.FormatValue(Data.Mean, FormatStrings(3)), OutputFlags, ValueFormatter.FormatValue(FourthMoment, FormatStrings(5)), OutputFlags, _sheet)
             ReportPrinter.WriteCells(StringTable.GetString(1183960), 0, Data.Kappa - _subModel.NumActiveXs, OutputFlags, ValueFormatter.FormatValue(Data.Threshold + Data.Threshold, FormatStrings(3)), OutputFlags, ValueFormatter.FormatValue(ThirdMoment, FormatStrings(5)), OutputFlags, _sheet)

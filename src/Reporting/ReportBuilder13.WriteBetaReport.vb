@@ -53,7 +53,7 @@ Namespace Reporting
                     ' This is the squared ratio of estimate to standard error, e.g. beta 3 and SE
                     ' 1.5 give 4.
                     AlphaLevel = (_subModel.Beta(ColumnIndex) / _standardError) ^ 2
-                    BetaLevel = 1.0 - NormalDistribution.ComputeLogRatio(AlphaLevel, 1.0)
+                    BetaLevel = 1.0 - NormalDistribution.ChiSquareCdf(AlphaLevel, 1.0)
 
                     ' The limits are Beta ± Ceiling × SE, e.g. beta 2, SE 0.5 and Ceiling 2 give 1
                     ' to 3.

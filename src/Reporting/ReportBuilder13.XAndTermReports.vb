@@ -158,7 +158,7 @@ Namespace Reporting
                         ' For example, a LogLike of -120 and a Lower of -115 give a chi-square of
                         ' 10.
                         AlphaLevel = 2 * Math.Abs(Data.ModelType.Terms(_termIndex).LogLike - Data.Lower)
-                        SecondMoment = 1 - NormalDistribution.ComputeLogRatio(AlphaLevel, MaxEffect)
+                        SecondMoment = 1 - NormalDistribution.ChiSquareCdf(AlphaLevel, MaxEffect)
                         _rowValues(4) = ValueFormatter.FormatValue(AlphaLevel, FormatStrings(3))
                         _rowValues(5) = ValueFormatter.FormatValue(SecondMoment, FormatStrings(5))
 

@@ -77,9 +77,9 @@ Partial Friend NotInheritable Class ReportBuilder14
                     ' Sequential F for the first k predictors: (R²k / k) / ((1 - R²k) / df2). For
                     ' example, R²k = 0.4, k = 2 and df2 = 20 give 0.2 / 0.03 = 6.67.
                     _lowerBound = _model.Mat.Sqr2(_rowIndex) / _minY / ((1.0# - _model.Mat.Sqr2(_rowIndex)) / _lineWidth)
-                    ' The p-value is one minus what ComputeRatio returns for this F and its two
+                    ' The p-value is one minus what FCdf returns for this F and its two
                     ' degrees of freedom.
-                    _partialPValue = 1.0# - NormalDistribution.ComputeRatio(_lowerBound, _minY, _lineWidth)
+                    _partialPValue = 1.0# - NormalDistribution.FCdf(_lowerBound, _minY, _lineWidth)
                 End If
             End If
             If ((_maxY > 0.0#) AndAlso (_errorDf > 0.0#)) Then
@@ -87,7 +87,7 @@ Partial Friend NotInheritable Class ReportBuilder14
                     ' Incremental F for the remaining predictors: ((R²full - R²k) / (NAX - k)) /
                     ' ((1 - R²full) / DFe). For example, 0.1 / 3 against 0.5 / 30 gives 2.0.
                     _incrementF = (_model.RSquare - _model.Mat.Sqr2(_rowIndex)) / _maxY / ((1.0# - _model.RSquare) / _errorDf)
-                    _incrementPValue = 1.0# - NormalDistribution.ComputeRatio(_incrementF, _maxY, _errorDf)
+                    _incrementPValue = 1.0# - NormalDistribution.FCdf(_incrementF, _maxY, _errorDf)
                 End If
             End If
             _rowValues(2) = ValueFormatter.FormatValue(_model.Mat.Sqr2(_rowIndex), _model.Fmt(2))

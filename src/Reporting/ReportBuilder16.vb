@@ -71,7 +71,7 @@ Friend NotInheritable Class ReportBuilder16
         ReportPrinter.WriteBlankLine(HeData)
         ProcedureSteps.WriteHeading(New Object() {"", "Chi-square", "DF", "Prob"}, HeData)
         ProcedureSteps.WriteCells(New Object() {"Mantel-Haenszel", ValueFormatter.FormatValue(chiSquare, valueFormat), 1,
-            ValueFormatter.FormatValue(1 - NormalDistribution.ComputeLogRatio(chiSquare, 1), valueFormat)}, HeData)
+            ValueFormatter.FormatValue(1 - NormalDistribution.ChiSquareCdf(chiSquare, 1), valueFormat)}, HeData)
         ReportPrinter.WriteSectionBreaks(HeData)
         ProcedureSteps.EndReport(panel, HeData)
         Exit Sub

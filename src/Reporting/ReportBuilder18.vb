@@ -58,7 +58,7 @@ Friend NotInheritable Class ReportBuilder18
             ReportPrinter.WriteBlankLine(HeData)
             ProcedureSteps.WriteHeading(New Object() {"", "T-squared", "F", "DF1", "DF2", "Prob"}, HeData)
             ProcedureSteps.WriteCells(New Object() {"Hotelling", ValueFormatter.FormatValue(t2, valueFormat), ValueFormatter.FormatValue(f, valueFormat), count, df2,
-                ValueFormatter.FormatValue(1 - NormalDistribution.ComputeRatio(f, count, df2), valueFormat)}, HeData)
+                ValueFormatter.FormatValue(1 - NormalDistribution.FCdf(f, count, df2), valueFormat)}, HeData)
             ReportPrinter.WriteSectionBreaks(HeData)
             ProcedureSteps.EndReport(panel, HeData)
         Catch

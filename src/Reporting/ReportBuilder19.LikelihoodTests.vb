@@ -48,7 +48,7 @@ Partial Friend NotInheritable Class ReportBuilder19
                 ' and full -112.0 give 17.0; Abs keeps it non-negative whichever log likelihood is
                 ' larger.
                 _hazardRatio = 2 * Abs(_analysisData.LogLikeFull - _analysisData.LogLikeNull)
-                _pValue2 = 1 - NormalDistribution.ComputeLogRatio(_hazardRatio, _dfValue)
+                _pValue2 = 1 - NormalDistribution.ChiSquareCdf(_hazardRatio, _dfValue)
                 _rowValues(4) = ValueFormatter.FormatValue(_hazardRatio, _formatStrings(3))
                 _rowValues(5) = ValueFormatter.FormatValue(_pValue2, _formatStrings(5))
             ElseIf _termIndex = _analysisData.DataSet.NumTerms + 1 Then
@@ -65,7 +65,7 @@ Partial Friend NotInheritable Class ReportBuilder19
                 ' Each term is tested against the full model using that term's own log likelihood
                 ' and its own degrees of freedom.
                 _hazardRatio = 2 * Abs(_analysisData.DataSet.Terms(_termIndex).LogLike - _analysisData.LogLikeFull)
-                _pValue2 = 1 - NormalDistribution.ComputeLogRatio(_hazardRatio, _dfValue)
+                _pValue2 = 1 - NormalDistribution.ChiSquareCdf(_hazardRatio, _dfValue)
                 _rowValues(4) = ValueFormatter.FormatValue(_hazardRatio, _formatStrings(3))
                 _rowValues(5) = ValueFormatter.FormatValue(_pValue2, _formatStrings(5))
             End If

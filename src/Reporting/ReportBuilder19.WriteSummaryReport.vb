@@ -62,7 +62,7 @@ Partial Friend NotInheritable Class ReportBuilder19
                 ' The pseudo R² is z²/(N - k + z²). For example, z = 2, N = 100 and k = 3 give
                 ' 4/101, about 0.040.
                 _currentWeight = _logLikelihood / (_effectiveCount - _model.NumActiveXs + _logLikelihood)
-                _pValue = 1 - NormalDistribution.ComputeLogRatio(_confidenceLevel * _confidenceLevel, 1.0#)
+                _pValue = 1 - NormalDistribution.ChiSquareCdf(_confidenceLevel * _confidenceLevel, 1.0#)
 
                 _rowValues(6) = ValueFormatter.FormatValue(_confidenceLevel, _formatStrings(3))
                 _rowValues(7) = ValueFormatter.FormatValue(_pValue, _formatStrings(5))

@@ -199,7 +199,7 @@ Partial Friend NotInheritable Class ReportBuilder20
         Dim values(,) As Double = CType(_valueMatrix.Clone, Double(,))
         TableBuilder.KruskalWallisStatistic(k, values, sizes, _chiSquare)
         _degreesOfFreedom = k - 1
-        Dim p As Double = 1 - NormalDistribution.ComputeLogRatio(_chiSquare, _degreesOfFreedom)
+        Dim p As Double = 1 - NormalDistribution.ChiSquareCdf(_chiSquare, _degreesOfFreedom)
         ReportSettings.PageLayout.OutputWidth = 12
         _reportSection.FirstSectionTitle = 1
         _reportSection.TitleRuler = _rulers(1)

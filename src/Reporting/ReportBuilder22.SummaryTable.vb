@@ -52,13 +52,13 @@ Namespace Reporting
 					' Sequential F for the first RowIndex terms, e.g. R² 0.5, 2 terms, 20 residual
 					' df gives (0.5/2)/(0.5/20) = 10.
 					_effectA = Results.Mat.Sqr2(_rowIndex) / _sectionDfA / ((1.0 - Results.Mat.Sqr2(_rowIndex)) / _residualDfA)
-					_effectB = 1.0 - NormalDistribution.ComputeRatio(_effectA, _sectionDfA, _residualDfA)
+					_effectB = 1.0 - NormalDistribution.FCdf(_effectA, _sectionDfA, _residualDfA)
 				End If
 				If _sectionDfB > 0.0 AndAlso _residualDfB > 0.0 AndAlso 1.0 - Results.RSquare > 0.0 Then
 					' Partial F for the terms after this row, e.g. full R² 0.6, this row 0.5, 3
 					' later terms, DFe 20 gives (0.1/3)/(0.4/20) ≈ 1.67.
 					_effectC = (Results.RSquare - Results.Mat.Sqr2(_rowIndex)) / _sectionDfB / ((1.0 - Results.RSquare) / _residualDfB)
-					_effectD = 1.0 - NormalDistribution.ComputeRatio(_effectC, _sectionDfB, _residualDfB)
+					_effectD = 1.0 - NormalDistribution.FCdf(_effectC, _sectionDfB, _residualDfB)
 				End If
 				_rowValues(2) = ValueFormatter.FormatValue(Results.Mat.Sqr2(_rowIndex), Results.Fmt(2))
 				_rowValues(3) = ValueFormatter.FormatValue(_effectA, Results.Fmt(12))

@@ -74,7 +74,7 @@ Partial Friend NotInheritable Class ReportBuilder23
 				' This is z squared over (n - p + z squared). For example, z = 2, n = 100 and p =
 				' 3 give 4 / 101, about 0.040.
 				_probability = _logLikelihood / (_effectiveSize - _coxModel.NumActiveXs + _logLikelihood)
-				_survivalFraction = 1 - NormalDistribution.ComputeLogRatio((_residualVariance * _residualVariance), 1)
+				_survivalFraction = 1 - NormalDistribution.ChiSquareCdf((_residualVariance * _residualVariance), 1)
 				_rowValues(6) = ValueFormatter.FormatValue(_residualVariance, _labels(3))
 				_rowValues(7) = ValueFormatter.FormatValue(_survivalFraction, _labels(5))
 				_rowValues(8) = ValueFormatter.FormatValue(_probability, _labels(13))

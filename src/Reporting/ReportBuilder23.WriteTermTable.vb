@@ -48,7 +48,7 @@ Partial Friend NotInheritable Class ReportBuilder23
                 ' The deviance compares the constant-hazard model with the PH model, e.g.
                 ' log-likelihoods -120 and -110 give 20 on NumActiveXs degrees of freedom.
                 _deviance = 2 * Math.Abs(_analysis.LogLikePH - _analysis.LogLikeConst)
-                _pValue = 1 - NormalDistribution.ComputeLogRatio(_deviance, _activeXCount)
+                _pValue = 1 - NormalDistribution.ChiSquareCdf(_deviance, _activeXCount)
                 _rowValues(4) = ValueFormatter.FormatValue(_deviance, _labels(3))
                 _rowValues(5) = ValueFormatter.FormatValue(_pValue, _labels(5))
 
@@ -65,7 +65,7 @@ Partial Friend NotInheritable Class ReportBuilder23
                 ' Each term's deviance is measured against the full PH model, using that term's
                 ' NumDF as degrees of freedom.
                 _deviance = 2 * Math.Abs(_analysis.DataSet.Terms(_termIndex).LogLike - _analysis.LogLikePH)
-                _pValue = 1 - NormalDistribution.ComputeLogRatio(_deviance, _activeXCount)
+                _pValue = 1 - NormalDistribution.ChiSquareCdf(_deviance, _activeXCount)
                 _rowValues(4) = ValueFormatter.FormatValue(_deviance, _labels(3))
                 _rowValues(5) = ValueFormatter.FormatValue(_pValue, _labels(5))
 

@@ -102,7 +102,7 @@ Partial Friend NotInheritable Class ReportBuilder24
 				' take the missing marker.
 				If MSError > 0 Then
 					_intercept = _ratio / MSError
-					_beta = 1.0# - NormalDistribution.ComputeRatio(_intercept, _minX, DFe)
+					_beta = 1.0# - NormalDistribution.FCdf(_intercept, _minX, DFe)
 					If DFe > 0 Then _adjustedRatio = NormalDistribution.InverseF(1.0# - AlphaTests, _minX, DFe) : _alphaValue = 1.0# - NormalDistribution.NoncentralF(_adjustedRatio, _minX, DFe, _minX * _intercept)
 				Else
 					_intercept = -1.7E+308 : _beta = -1.7E+308 : _alphaValue = -1.7E+308

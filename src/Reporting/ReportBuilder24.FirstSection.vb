@@ -67,14 +67,14 @@ Partial Friend NotInheritable Class ReportBuilder24
                 ' F to enter is (R² alone / df entered) over ((1 − R² alone) / df residual). For
                 ' example, R² 0.4 with df 1 and 20 gives 0.4 / 0.03 = 13.33.
                 _fToEnter = (_modelResults.Mat.Sqr2(_rowIndex)) / _dfEntered / ((1 - _modelResults.Mat.Sqr2(_rowIndex)) / _dfResidual)
-                _pToEnter = 1 - NormalDistribution.ComputeRatio(_fToEnter, _dfEntered, _dfResidual)
+                _pToEnter = 1 - NormalDistribution.FCdf(_fToEnter, _dfEntered, _dfResidual)
             End If
 
             If _dfRemaining > 0 AndAlso _dfError > 0 AndAlso 1 - _modelResults.RSquare > 0 Then
                 ' F change uses the full-model R² against this predictor's R² alone. For example,
                 ' (0.6 − 0.4) / 2 over (0.4 / 25) gives 0.1 / 0.016 = 6.25.
                 _fChange = (_modelResults.RSquare - _modelResults.Mat.Sqr2(_rowIndex)) / _dfRemaining / ((1 - _modelResults.RSquare) / _dfError)
-                _pChange = 1 - NormalDistribution.ComputeRatio(_fChange, _dfRemaining, _dfError)
+                _pChange = 1 - NormalDistribution.FCdf(_fChange, _dfRemaining, _dfError)
             End If
 
             _rowValues(2) = ValueFormatter.FormatValue(_modelResults.Mat.Sqr2(_rowIndex), _modelResults.Fmt(2))

@@ -94,8 +94,8 @@ Friend NotInheritable Class ReportBuilder30
             If CInt(cells(9).Values(0)) <> 0 Then
                 ProcedureSteps.WriteTitle(Labels(1), "Box's M test", "", HeData, Rulers)
                 ProcedureSteps.WriteHeading(New Object() {"", "M", "Statistic", "DF1", "DF2", "Prob"}, HeData)
-                ProcedureSteps.WriteCells(New Object() {"F", m, f, df1, df2, 1 - NormalDistribution.ComputeRatio(f, df1, df2)}, HeData)
-                ProcedureSteps.WriteCells(New Object() {"Chi-square", m, chiSquare, df1, "", 1 - NormalDistribution.ComputeLogRatio(chiSquare, df1)}, HeData)
+                ProcedureSteps.WriteCells(New Object() {"F", m, f, df1, df2, 1 - NormalDistribution.FCdf(f, df1, df2)}, HeData)
+                ProcedureSteps.WriteCells(New Object() {"Chi-square", m, chiSquare, df1, "", 1 - NormalDistribution.ChiSquareCdf(chiSquare, df1)}, HeData)
                 ReportPrinter.WriteBlankLine(HeData)
             End If
             ReportPrinter.WriteSectionBreaks(HeData)

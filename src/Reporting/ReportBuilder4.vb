@@ -65,7 +65,7 @@ Friend NotInheritable Class ReportBuilder4
             For k As Integer = 0 To p - 1
                 Dim f As Double = h(k, k) / q / (e(k, k) / errorDf)
                 ProcedureSteps.WriteCells(New Object() {ProcedureSteps.VariableName(varNos(k)), "Between", q, ValueFormatter.FormatValue(h(k, k), valueFormat), ValueFormatter.FormatValue(h(k, k) / q, valueFormat),
-                    ValueFormatter.FormatValue(f, valueFormat), ValueFormatter.FormatValue(1 - NormalDistribution.ComputeRatio(f, q, errorDf), valueFormat)}, HeData)
+                    ValueFormatter.FormatValue(f, valueFormat), ValueFormatter.FormatValue(1 - NormalDistribution.FCdf(f, q, errorDf), valueFormat)}, HeData)
                 ProcedureSteps.WriteCells(New Object() {"", "Within", errorDf, ValueFormatter.FormatValue(e(k, k), valueFormat), ValueFormatter.FormatValue(e(k, k) / errorDf, valueFormat)}, HeData)
             Next k
             ReportPrinter.WriteSectionBreaks(HeData)

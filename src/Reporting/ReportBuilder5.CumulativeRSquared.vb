@@ -71,7 +71,7 @@ Partial Friend NotInheritable Class ReportBuilder5
 				' Cumulative F is (R²/k) / ((1 − R²)/dfResidual); for example R² = 0.5, k = 2 and
 				' 20 residual df give 0.25 / 0.025 = 10.
 				_fStatistic = _model.Mat.Sqr2(_rowIndex) / _dfRegression / ((1 - _model.Mat.Sqr2(_rowIndex)) / _dfResidual)
-				_pValue = 1 - NormalDistribution.ComputeRatio(_fStatistic,_dfRegression,_dfResidual)
+				_pValue = 1 - NormalDistribution.FCdf(_fStatistic,_dfRegression,_dfResidual)
 			End If
 		End If
 		If _dfRegressionPartial > 0 AndAlso _dfResidualPartial > 0 Then
@@ -79,7 +79,7 @@ Partial Friend NotInheritable Class ReportBuilder5
 				' Tests the R² still to be added by the later predictors against the full model's
 				' error df, using the final RSquare as the denominator.
 				_fStatisticPartial = (_model.RSquare - _model.Mat.Sqr2(_rowIndex)) / _dfRegressionPartial / ((1 - _model.RSquare) / _dfResidualPartial)
-				_median = 1 - NormalDistribution.ComputeRatio(_fStatisticPartial,_dfRegressionPartial,_dfResidualPartial)
+				_median = 1 - NormalDistribution.FCdf(_fStatisticPartial,_dfRegressionPartial,_dfResidualPartial)
 			End If
 		End If
 

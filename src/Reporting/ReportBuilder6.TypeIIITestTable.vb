@@ -80,7 +80,7 @@ Namespace Reporting
                     ' to the missing marker.
                     If _regressionModel.MSError > 0 Then
                         _rightPadding = _termMeanSquare / _regressionModel.MSError
-                        _leftPadding = 1 - NormalDistribution.ComputeRatio(_rightPadding, _bottomPadding, _regressionModel.DFe)
+                        _leftPadding = 1 - NormalDistribution.FCdf(_rightPadding, _bottomPadding, _regressionModel.DFe)
                         If _regressionModel.DFe > 0 Then
                             _fCritical = NormalDistribution.FInverse(1 - _regressionModel.AlphaTests, _bottomPadding, _regressionModel.DFe)
                             _pValue = 1 - NormalDistribution.NoncentralFCdf(_fCritical, _bottomPadding, _regressionModel.DFe, _bottomPadding * _rightPadding)

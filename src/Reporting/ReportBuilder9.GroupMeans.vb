@@ -87,7 +87,7 @@ Partial Friend NotInheritable Class ReportBuilder9
                             ' ratio of 1.5.
                             Real04 = Real07 / Real06
                             Real03 = Number59
-                            Real02 = NormalDistribution.ComputeRatio(Real04, Real03, Real05)
+                            Real02 = NormalDistribution.FCdf(Real04, Real03, Real05)
                             ' A ratio that is zero or negative gets a significance of 1.0, so it
                             ' is never marked.
                             If Real04 > 0.0 Then

@@ -190,7 +190,7 @@ Partial Friend NotInheritable Class ReportWriter
 				LogLikeDifference = 2 * Math.Abs(_model.ModelType.Terms(TermIndex).LogLike - _model.Lower)
 
 
-				PValue = 1 - NormalDistribution.ComputeLogRatio(LogLikeDifference, DegreesOfFreedom)
+				PValue = 1 - NormalDistribution.ChiSquareCdf(LogLikeDifference, DegreesOfFreedom)
 				RowValues(4) = ValueFormatter.FormatValue(LogLikeDifference, _formatStrings(3))
 				RowValues(5) = ValueFormatter.FormatValue(PValue, _formatStrings(5))
 

@@ -108,11 +108,11 @@ Namespace Reporting
             ' Both data rows print this same Kappa - NumActiveXs. Example: Kappa 20 with 3 active
             ' Xs gives 17.
             DegreesOfFreedom = _model.Kappa - _subModel.NumActiveXs
-            _thresholdValue = 1 - NormalDistribution.ComputeLogRatio(_model.Mean, DegreesOfFreedom)
+            _thresholdValue = 1 - NormalDistribution.ChiSquareCdf(_model.Mean, DegreesOfFreedom)
 
             ' This doubled Threshold must match the expression printed in the last row below, or
             ' the probability and its argument disagree.
-            _scaleParameter = 1 - NormalDistribution.ComputeLogRatio(_model.Threshold + _model.Threshold, DegreesOfFreedom)
+            _scaleParameter = 1 - NormalDistribution.ChiSquareCdf(_model.Threshold + _model.Threshold, DegreesOfFreedom)
 
             ReportPrinter.WriteCells(StringTable.GetString(803074), 0, _model.Kappa - _subModel.NumActiveXs, FieldWidth, ValueFormatter.FormatValue(_model.Mean, _formatStrings(3)), FieldWidth, ValueFormatter.FormatValue(_thresholdValue, _formatStrings(5)), FieldWidth, Header)
 

@@ -58,7 +58,7 @@ Namespace Reporting
                 If Root > 0.0# Then
                     ' Chi-square is (Beta / SE)^2. For example, Beta 2 and SE 0.5 give 16.
                     LogLikeDifference = (_subModel.Beta(ActiveIndex) / Root) ^ 2
-                    _powerTarget = 1.0# - NormalDistribution.ComputeLogRatio(LogLikeDifference, 1.0#)
+                    _powerTarget = 1.0# - NormalDistribution.ChiSquareCdf(LogLikeDifference, 1.0#)
                     ' Limits are Beta ± Ceiling * SE. For example, Beta 2, SE 0.5 and Ceiling 1.96
                     ' give 1.02 and 2.98.
                     RowValues(6) = ValueFormatter.FormatValue(_subModel.Beta(ActiveIndex) - _model.Ceiling * Root, _formatStrings(1))

@@ -354,11 +354,11 @@ Partial Module ReportWriter3
 								.LRatioCM.SE = (1 / .Ea) + (1 / .EB)
 								' LR Test for Common Hazard Ratio
 								.CS_CM.Ts = .LRatioCM.SE * (.Oa - .Ea) ^ 2
-                                .CS_CM.Prob = 1.0 - NormalDistribution.ComputeLogRatio(.CS_CM.Ts, 1)
+                                .CS_CM.Prob = 1.0 - NormalDistribution.ChiSquareCdf(.CS_CM.Ts, 1)
 								' Mantel-Haenszel Test for Common Hazard Ratio
 								If .V > 0 Then
 									.CS_MH.Ts = (CDbl(.Oa - .Ea) ^ 2) / .V
-                                    .CS_MH.Prob = 1.0 - NormalDistribution.ComputeLogRatio(.CS_MH.Ts, 1)
+                                    .CS_MH.Prob = 1.0 - NormalDistribution.ChiSquareCdf(.CS_MH.Ts, 1)
 								End If
 								' Only from this point does SE hold the standard error of the log
 								' ratio.

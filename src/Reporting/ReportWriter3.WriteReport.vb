@@ -220,7 +220,7 @@ Partial Module ReportWriter3
                     degreesFreedom = km.NumGroups - 1
                     cells(3) = degreesFreedom
                     ' Section 3 computes the same probability again. Keep the two in step.
-                    prob = 1 - NormalDistribution.ComputeLogRatio(km.Cs(testNo), degreesFreedom)
+                    prob = 1 - NormalDistribution.ChiSquareCdf(km.Cs(testNo), degreesFreedom)
                     cells(4) = ValueFormatter.FormatValue(prob, km.FmtPct)
                     ' The randomization column and the footnote below appear only when NMC is
                     ' above zero. Otherwise that cell stays empty.
@@ -285,7 +285,7 @@ Partial Module ReportWriter3
                         End If
                     Next groupPos
                     degreesFreedom = km.NumGroups - 1
-                    prob = 1 - NormalDistribution.ComputeLogRatio(km.Cs(testNo), degreesFreedom)
+                    prob = 1 - NormalDistribution.ChiSquareCdf(km.Cs(testNo), degreesFreedom)
                     cells(1) = ValueFormatter.FormatValue(prob, km.FmtPct)
                     ReportPrinter.WriteCells(StringTable.GetString(1085417) & cells(1), 0, he)
                     ' Both branches clear headerShown, so every test starts with its own title and

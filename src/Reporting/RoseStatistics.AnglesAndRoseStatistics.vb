@@ -528,7 +528,7 @@ Partial Module RoseStatistics
                         testVal = NormalDistribution.BesselI(selector, .KappaCorrected) / testVal
                         If testVal <> 0 Then
                             .ConcentrationTest.Value = .Count * .KappaCorrected / testVal * .Sin0 * .Sin0
-                            .ConcentrationTest.Prob = 1 - NormalDistribution.ComputeLogRatio(.ConcentrationTest.Value, 1)
+                            .ConcentrationTest.Prob = 1 - NormalDistribution.ChiSquareCdf(.ConcentrationTest.Value, 1)
                         End If
                     End If
 
@@ -544,7 +544,7 @@ Partial Module RoseStatistics
                             testVal = (.ResultantLength0 - .Cos0) / testVal
                             If testVal > 0 Then
                                 .LinearTest.Value = testVal
-                                .LinearTest.Prob = 1 - NormalDistribution.ComputeRatio(.LinearTest.Value, 1, .Count - 1)
+                                .LinearTest.Prob = 1 - NormalDistribution.FCdf(.LinearTest.Value, 1, .Count - 1)
                             End If
                         End If
                     End If
@@ -563,7 +563,7 @@ Partial Module RoseStatistics
                         testVal = 2 - (.Cos0 * .Cos0)
                         If testVal <> 0 Then
                             .ZTest.Value = 4 * .Count * ((.ResultantLength0 * .ResultantLength0) - (.Cos0 * .Cos0)) / testVal
-                            .ZTest.Prob = 1 - NormalDistribution.ComputeLogRatio(.ZTest.Value, 1)
+                            .ZTest.Prob = 1 - NormalDistribution.ChiSquareCdf(.ZTest.Value, 1)
                         End If
                     Else
                         testVal = 1 - (.ResultantLength0 * .ResultantLength0)
@@ -573,7 +573,7 @@ Partial Module RoseStatistics
                                 chiHigh = .Count * .Count + 3 * .Count + .Count * .Cos0 * (.Count * .Cos0)
                                 chiHigh = 2 * .Count * .Count * .Count / chiHigh
                                 .ZTest.Value = chiHigh * Math.Log(testVal)
-                                .ZTest.Prob = 1 - NormalDistribution.ComputeLogRatio(.ZTest.Value, 1)
+                                .ZTest.Prob = 1 - NormalDistribution.ChiSquareCdf(.ZTest.Value, 1)
                             End If
                         End If
                     End If
@@ -589,7 +589,7 @@ Partial Module RoseStatistics
                         testVal = Math.Sin(.MeanDirection - rose.Theta0R) * Math.Sqrt(testVal)
                         If testVal <> 0 Then
                             .RayleighTest.Value = testVal * testVal
-                            .RayleighTest.Prob = 1 - NormalDistribution.ComputeLogRatio(.RayleighTest.Value, 1)
+                            .RayleighTest.Prob = 1 - NormalDistribution.ChiSquareCdf(.RayleighTest.Value, 1)
                         End If
                     End If
 
@@ -602,7 +602,7 @@ Partial Module RoseStatistics
                     If rose.Kappa0 > 0 Then
                         testVal = (1 / rose.Kappa0) + (0.375 / rose.Kappa0 / rose.Kappa0)
                         .WatsonTest.Value = 2 * .Count * (1 - .RBar) / testVal
-                        .WatsonTest.Prob1 = NormalDistribution.ComputeLogRatio(.WatsonTest.Value, .Count - 1)
+                        .WatsonTest.Prob1 = NormalDistribution.ChiSquareCdf(.WatsonTest.Value, .Count - 1)
                         .WatsonTest.Prob2 = 1 - .WatsonTest.Prob1
                     End If
                 End If
@@ -812,7 +812,7 @@ Partial Module RoseStatistics
                             zSin = sin2Sum / Math.Sqrt(Math.Abs(varSin * nObs))
                             ' zCos^2 + zSin^2 is referred to 2 degrees of freedom.
                             groups(grp).BimodalTest = (zCos * zCos) + (zSin * zSin)
-                            groups(grp).BimodalProb = 1 - NormalDistribution.ComputeLogRatio(groups(grp).BimodalTest, 2)
+                            groups(grp).BimodalProb = 1 - NormalDistribution.ChiSquareCdf(groups(grp).BimodalTest, 2)
                         End If
                     End If
                 End If
@@ -834,13 +834,13 @@ Partial Module RoseStatistics
 
                 groups(grp).RayleighZ = 2 * nObs * rBar * rBar
                 ' Z = 2 n RBar^2. For example, n = 20 and RBar = 0.5 give 10.
-                groups(grp).RayleighZProb = 1 - NormalDistribution.ComputeLogRatio(groups(grp).RayleighZ, 2)
+                groups(grp).RayleighZProb = 1 - NormalDistribution.ChiSquareCdf(groups(grp).RayleighZ, 2)
 
                 ' Compute the corrected Rayleigh Z test.
 
                 groups(grp).RayleighZ2 = (groups(grp).RayleighZ * (1 - (1 / (nObs + nObs)))) + (rBar * rBar * rBar * rBar * nObs / 2)
                 ' The corrected value is Z(1 - 1/(2n)) + n RBar^4 / 2.
-                groups(grp).RayleighZ2Prob = 1 - NormalDistribution.ComputeLogRatio(groups(grp).RayleighZ2, 2)
+                groups(grp).RayleighZ2Prob = 1 - NormalDistribution.ChiSquareCdf(groups(grp).RayleighZ2, 2)
             End If
         Next grp
 

@@ -140,7 +140,7 @@ Partial Module RoseStatistics
                 rose.FTest(testIndex) = fNum * (1 + 0.375 / kappa)
                 dfNum = numGroups - 1
                 dfDen = totalCount - numGroups
-                rose.FTestProb(testIndex) = 1 - NormalDistribution.ComputeRatio(rose.FTest(testIndex), dfNum, dfDen)
+                rose.FTestProb(testIndex) = 1 - NormalDistribution.FCdf(rose.FTest(testIndex), dfNum, dfDen)
             End If
         End If
 
@@ -154,13 +154,13 @@ Partial Module RoseStatistics
                 If sumW > 0 Then
                     rose.KappaTest(testIndex) = sumWXX - (sumWX * sumWX / sumW)
                     dfNum = numGroups - 1
-                    rose.KappaProb(testIndex) = 1 - NormalDistribution.ComputeLogRatio(rose.KappaTest(testIndex), dfNum)
+                    rose.KappaProb(testIndex) = 1 - NormalDistribution.ChiSquareCdf(rose.KappaTest(testIndex), dfNum)
                 End If
             ElseIf meanLen <= 0.7 Then
                 If sumW > 0 Then
                     rose.KappaTest(testIndex) = sumWXX - (sumWX * sumWX / sumW)
                     dfNum = numGroups - 1
-                    rose.KappaProb(testIndex) = 1 - NormalDistribution.ComputeLogRatio(rose.KappaTest(testIndex), dfNum)
+                    rose.KappaProb(testIndex) = 1 - NormalDistribution.ChiSquareCdf(rose.KappaTest(testIndex), dfNum)
                 End If
             Else
                 resid = totalCount - numGroups
@@ -176,7 +176,7 @@ Partial Module RoseStatistics
                         corr = corr / (numGroups - 1) / 3
                         rose.KappaTest(testIndex) = ratio / (1 + corr)
                         dfNum = numGroups - 1
-                        rose.KappaProb(testIndex) = 1 - NormalDistribution.ComputeLogRatio(rose.KappaTest(testIndex), dfNum)
+                        rose.KappaProb(testIndex) = 1 - NormalDistribution.ChiSquareCdf(rose.KappaTest(testIndex), dfNum)
                     End If
                 End If
             End If

@@ -140,7 +140,7 @@ Partial Module RoseStatistics
         ' Doubling gives 2 * sum(C_i^2 + S_i^2) / n_i. Xi = 2(g - 1) is passed with it; for a pair
         ' of groups that is 2.
         uStat = uStat + uStat
-        uProb = 1 - NormalDistribution.ComputeLogRatio(uStat, Xi)
+        uProb = 1 - NormalDistribution.ChiSquareCdf(uStat, Xi)
     End Sub
 End Module
 End Namespace

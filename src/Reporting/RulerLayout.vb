@@ -49,7 +49,7 @@ Friend NotInheritable Class RulerLayout
                 sum += r(k) ^ 2
                 q += n * (n + 2.0) * r(k) ^ 2 / (n - k)
                 ProcedureSteps.WriteCells(New Object() {k, SeriesSteps.Shown(r(k), precision), SeriesSteps.Shown(standardError, precision),
-                    SeriesSteps.Shown(q, precision), k, SeriesSteps.Shown(1 - NormalDistribution.ComputeLogRatio(q, k), precision)}, HeData)
+                    SeriesSteps.Shown(q, precision), k, SeriesSteps.Shown(1 - NormalDistribution.ChiSquareCdf(q, k), precision)}, HeData)
             Next k
             ReportPrinter.WriteBlankLine(HeData)
         End If

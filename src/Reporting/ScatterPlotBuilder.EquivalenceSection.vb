@@ -113,7 +113,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
 
         InterquartileRange = (_columns(2).Values(1).CrossSum + _columns(1).Values(1).CrossSum) / Threshold
 
-        Zeta = NormalDistribution.Difference(1 - _currentValue, Threshold)
+        Zeta = NormalDistribution.TQuantile(1 - _currentValue, Threshold)
 
         Xi = Alpha / Math.Sqrt(Omega * Quantile2)
 

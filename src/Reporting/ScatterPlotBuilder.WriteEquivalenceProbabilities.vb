@@ -49,11 +49,11 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
 
         Lambda = (Theta - _centerX - Sigma) / SecondSample.ScaleStep
 
-        _leftEdge = NormalDistribution.Scale(-Eta, SecondSample.Threshold)
-        _rightEdge = NormalDistribution.Scale(Lambda, SecondSample.Threshold)
+        _leftEdge = NormalDistribution.TCdf(-Eta, SecondSample.Threshold)
+        _rightEdge = NormalDistribution.TCdf(Lambda, SecondSample.Threshold)
 
         Slope = Math.Max(_leftEdge, _rightEdge)
-        Epsilon = Math.Abs(NormalDistribution.Difference(_currentValue, SecondSample.Threshold))
+        Epsilon = Math.Abs(NormalDistribution.TQuantile(_currentValue, SecondSample.Threshold))
 
         ' Cells are 1-based, so index 0 stays unused.
         ReDim _cellValues(7)

@@ -40,13 +40,13 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
 		Eta = (Theta - _centerX - ZScore) / SecondSample.ScaleStep
 		Lambda = (Theta - _centerX - Sigma) / SecondSample.ScaleStep
 
-		_leftEdge = NormalDistribution.Scale(-Eta, SecondSample.Threshold)
-		_rightEdge = NormalDistribution.Scale(Lambda, SecondSample.Threshold)
+		_leftEdge = NormalDistribution.TCdf(-Eta, SecondSample.Threshold)
+		_rightEdge = NormalDistribution.TCdf(Lambda, SecondSample.Threshold)
 
 		' The reported probability is the larger of the two one-sided probabilities.
 		Slope = System.Math.Max(_leftEdge, _rightEdge)
 
-		Epsilon = System.Math.Abs(NormalDistribution.Difference(_currentValue, SecondSample.Threshold))
+		Epsilon = System.Math.Abs(NormalDistribution.TQuantile(_currentValue, SecondSample.Threshold))
 
 		' Index 0 is never filled. The cell numbers do not match printed column order. The Invoke
 		' call below decides the order.

@@ -512,7 +512,7 @@ Module ScatterPlotReport2
 			Next i
 
 			'calculate p value
-			stats.Noise = 1.0 - NormalDistribution.ComputeLogRatio(stats.Intensity, stats.Background)
+			stats.Noise = 1.0 - NormalDistribution.ChiSquareCdf(stats.Intensity, stats.Background)
 		End If
 
 	End Sub
@@ -760,7 +760,7 @@ Module ScatterPlotReport2
 					sumwj = sumwj + wj(i) * limits(i).Value * limits(i).Value
 				Next i
 				stats.Intensity = sumwj
-				stats.Noise = 1.0 - NormalDistribution.ComputeLogRatio(stats.Intensity, stats.Background)
+				stats.Noise = 1.0 - NormalDistribution.ChiSquareCdf(stats.Intensity, stats.Background)
 			End If
 		Else 'calculate df and ss for other components
 			stats.Background = 1.0
@@ -778,7 +778,7 @@ Module ScatterPlotReport2
 					xjbar = xjbar + wj(i) * limits(i).Value
 				Next i
 				stats.Intensity = (xjbar / sumwj) * xjbar
-				stats.Noise = 1.0 - NormalDistribution.ComputeLogRatio(stats.Intensity, stats.Background)
+				stats.Noise = 1.0 - NormalDistribution.ChiSquareCdf(stats.Intensity, stats.Background)
 			End If
 		End If
 	End Sub

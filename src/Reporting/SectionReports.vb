@@ -238,7 +238,7 @@ Module SectionReports
 
       ' With one contrast df is 0 and the probability is set to 1.
       If df > 0 Then
-         prob = 1 - NormalDistribution.ComputeLogRatio(chiSquare, df)
+         prob = 1 - NormalDistribution.ChiSquareCdf(chiSquare, df)
       Else
          prob = 1
       End If
@@ -702,7 +702,7 @@ Module SectionReports
                   If msError > 0 Then
                      fRatio = meanSquare / msError
                      dfTerm = df
-                     prob = NormalDistribution.ComputeRatio(fRatio, dfTerm, dfError)
+                     prob = NormalDistribution.FCdf(fRatio, dfTerm, dfError)
                      ' The probability shown is 1 minus the returned value. An F of 0 or less gets
                      ' probability 1.
                      If fRatio > 0 Then
@@ -837,7 +837,7 @@ Module SectionReports
                   If msError > 0 Then
                      fRatio = meanSquare / msError
                      dfTerm = df
-                     prob = NormalDistribution.ComputeRatio(fRatio, dfTerm, dfError)
+                     prob = NormalDistribution.FCdf(fRatio, dfTerm, dfError)
                      If fRatio > 0 Then
                         prob = 1 - prob
                      Else
@@ -858,16 +858,16 @@ Module SectionReports
                         ' Each adjustment scales both degrees of freedom by the same epsilon while
                         ' F stays the same. Example: a lower bound of 1/2 with df 2 and 20 tests
                         ' on 1 and 10.
-                        probLB = NormalDistribution.ComputeRatio(fRatio, dfTerm * lbEps, dfError * lbEps)
+                        probLB = NormalDistribution.FCdf(fRatio, dfTerm * lbEps, dfError * lbEps)
                         If ggEps > 0 Then
-                           probGG = NormalDistribution.ComputeRatio(fRatio, dfTerm * ggEps, dfError * ggEps)
+                           probGG = NormalDistribution.FCdf(fRatio, dfTerm * ggEps, dfError * ggEps)
                         Else
                            ' When the epsilon is 0 or less, the sentinel is stored in place of an
                            ' adjusted probability.
                            probGG = -1.7E+308
                         End If
                         If hfEps > 0 Then
-                           probHF = NormalDistribution.ComputeRatio(fRatio, dfTerm * hfEps, dfError * hfEps)
+                           probHF = NormalDistribution.FCdf(fRatio, dfTerm * hfEps, dfError * hfEps)
                         Else
                            probHF = -1.7E+308
                         End If

@@ -142,7 +142,7 @@ Partial Friend NotInheritable Class SpectrumReport
                 _extraObjects(3) = ValueFormatter.FormatValue(PartialSums(CurrentPage), StringTable.GetString(894086))
 
                 ' A PValue below 0.05 selects label 64, and any other value selects label 65.
-                PValue = 1 - NormalDistribution.ComputeLogRatio(PartialSums(CurrentPage), PageDelta)
+                PValue = 1 - NormalDistribution.ChiSquareCdf(PartialSums(CurrentPage), PageDelta)
                 _extraObjects(4) = ValueFormatter.FormatValue(PValue, StringTable.GetString(892374))
 
                 If PValue < 0.05 Then

@@ -33,7 +33,7 @@ Module StatisticsHelpers
         End If
         sample.StdDev = Math.Sqrt(sample.SumSquares / (n - 1))
         sample.StdError = sample.StdDev / Math.Sqrt(n)
-        sample.Statistic = NormalDistribution.Difference(1 - (1 - level) / 2, n - 1)
+        sample.Statistic = NormalDistribution.TQuantile(1 - (1 - level) / 2, n - 1)
         sample.LowerLimit = sample.Mean - sample.Statistic * sample.StdError
         sample.UpperLimit = sample.Mean + sample.Statistic * sample.StdError
     End Sub
@@ -62,7 +62,7 @@ Module StatisticsHelpers
         result.StdDev = Math.Sqrt(pooledVariance)
         result.StdError = se : result.ScaleStep = se
         result.Threshold = df
-        result.Statistic = NormalDistribution.Difference(1 - (1 - level) / 2, df)
+        result.Statistic = NormalDistribution.TQuantile(1 - (1 - level) / 2, df)
         result.LowerLimit = estimate - result.Statistic * se
         result.UpperLimit = estimate + result.Statistic * se
         If se <= 0 Then
@@ -72,9 +72,9 @@ Module StatisticsHelpers
         Dim t As Double = (estimate - mu) / se
         result.RangeValue = t
         Select Case alternative
-            Case FENBEFEN.Enums._AlternativeHypo.LessThan : result.PValue = NormalDistribution.Scale(t, df)
-            Case FENBEFEN.Enums._AlternativeHypo.GreaterThan : result.PValue = 1 - NormalDistribution.Scale(t, df)
-            Case Else : result.PValue = 2 * (1 - NormalDistribution.Scale(Math.Abs(t), df))
+            Case FENBEFEN.Enums._AlternativeHypo.LessThan : result.PValue = NormalDistribution.TCdf(t, df)
+            Case FENBEFEN.Enums._AlternativeHypo.GreaterThan : result.PValue = 1 - NormalDistribution.TCdf(t, df)
+            Case Else : result.PValue = 2 * (1 - NormalDistribution.TCdf(Math.Abs(t), df))
         End Select
         result.Slope = result.PValue
     End Sub
@@ -107,7 +107,7 @@ Module StatisticsHelpers
         Dim lo As Double = total / 2 - 1000, hi As Double = total / 2
         For i As Integer = 1 To 200
             Dim mid As Double = (lo + hi) / 2
-            Dim cover As Double = NormalDistribution.Scale(total - mid, df) - NormalDistribution.Scale(mid, df)
+            Dim cover As Double = NormalDistribution.TCdf(total - mid, df) - NormalDistribution.TCdf(mid, df)
             If cover > target Then lo = mid Else hi = mid
         Next
         k1 = (lo + hi) / 2

@@ -66,7 +66,7 @@ Partial Friend NotInheritable Class SummaryReport
 			' With Step 30, Ratio 2, Limit 20 and Bias 10, Margin is 15, Gain is 2 and Tolerance
 			' is 7.5.
 			Tolerance = Margin / Gain
-			Thickness = 1 - NormalDistribution.ComputeRatio(Tolerance, Ratio, Bias)
+			Thickness = 1 - NormalDistribution.FCdf(Tolerance, Ratio, Bias)
 
 			' The Epsilon test skips dividing by a mean at or near zero; Gain 4 and mean 8 give
 			' Padding 0.25.

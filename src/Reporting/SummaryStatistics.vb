@@ -560,7 +560,7 @@ Module SummaryStatistics
                 cstep = 1.0# - options.Alpha / 2.0#
                 lower = state.Summary.Count - 1.0#
 
-                margin = (NormalDistribution.Difference(cstep, lower) * state.Summary.StdDev) / System.Math.Sqrt(state.Summary.Count)
+                margin = (NormalDistribution.TQuantile(cstep, lower) * state.Summary.StdDev) / System.Math.Sqrt(state.Summary.Count)
 
                 state.Summary.MeanLower = state.Summary.Mean - margin
                 state.Summary.MeanUpper = state.Summary.Mean + margin

@@ -573,7 +573,7 @@ PastLoop1:
                         ' groups give 2.
                         DF = Pw.NumGroups - 1.0
                         D(3) = DF
-                        PValue = 1 - NormalDistribution.ComputeLogRatio(Pw.Cs(TestNum), DF)
+                        PValue = 1 - NormalDistribution.ChiSquareCdf(Pw.Cs(TestNum), DF)
                         D(4) = ValueFormatter.FormatValue(PValue, Pw.FmtPct)
                         If PValue <= Pw.CLAlpha Then
                             D(5) = StringTable.GetString(199614)
@@ -659,7 +659,7 @@ PastLoop1:
                                     D(2) = ValueFormatter.FormatValue(c.Cs(TestNum), c.FmtChi2)
                                     DF = c.NumGroups - 1.0
                                     D(3) = DF
-                                    PValue = 1 - NormalDistribution.ComputeLogRatio(c.Cs(TestNum), DF)
+                                    PValue = 1 - NormalDistribution.ChiSquareCdf(c.Cs(TestNum), DF)
                                     D(4) = ValueFormatter.FormatValue(PValue, c.FmtPct)
                                     If PValue <= c.CLAlpha Then
                                         D(5) = StringTable.GetString(199614)
@@ -728,7 +728,7 @@ PastLoop1:
                         Next J
 
                         DF = Pw.NumGroups - 1.0
-                        PValue = 1 - NormalDistribution.ComputeLogRatio(Pw.Cs(TestNum), DF)
+                        PValue = 1 - NormalDistribution.ChiSquareCdf(Pw.Cs(TestNum), DF)
                         D(1) = ValueFormatter.FormatValue(PValue, Pw.FmtPct)
                         ReportPrinter.WriteCells(StringTable.GetString(1085417) & D(1), 0, Heading)
                         ReportPrinter.WriteBlankLine(Heading)
@@ -1247,11 +1247,11 @@ PastLoop1:
                                     ' This is a chi-square on 1 df, (Oa - Ea)^2 * (1/Ea + 1/Eb).
                                     ' Example: Oa 8, Ea 5 and Eb 10 give 9 * 0.3 = 2.7.
                                     .CS_CM.Ts = .LRatioCM.SE * (.Oa - .Ea) ^ 2
-                                    .CS_CM.Prob = 1 - NormalDistribution.ComputeLogRatio(.CS_CM.Ts, 1)
+                                    .CS_CM.Prob = 1 - NormalDistribution.ChiSquareCdf(.CS_CM.Ts, 1)
 
                                     If .V > 0 Then
                                         .CS_MH.Ts = ((.Oa - .Ea) ^ 2) / .V
-                                        .CS_MH.Prob = 1 - NormalDistribution.ComputeLogRatio(.CS_MH.Ts, 1)
+                                        .CS_MH.Prob = 1 - NormalDistribution.ChiSquareCdf(.CS_MH.Ts, 1)
                                     End If
 
                                     .LRatioCM.SE = Math.Sqrt(Math.Abs(.LRatioCM.SE))

@@ -585,7 +585,7 @@ Module SurvivalStatistics
         Next a
         MatrixInversion.QuadraticForm(df, scores, matrix, result.ChiSquare)
         result.DegreesOfFreedom = df
-        result.PValue = 1.0# - NormalDistribution.ComputeLogRatio(result.ChiSquare, result.DegreesOfFreedom)
+        result.PValue = 1.0# - NormalDistribution.ChiSquareCdf(result.ChiSquare, result.DegreesOfFreedom)
     End Sub
 
     ''' <summary>
@@ -1066,7 +1066,7 @@ Module SurvivalStatistics
         End If
         MatrixInversion.QuadraticForm(df, scoreSum, covSum, result.ChiSquare)
         result.DegreesOfFreedom = df
-        result.PValue = 1.0# - NormalDistribution.ComputeLogRatio(result.ChiSquare, result.DegreesOfFreedom)
+        result.PValue = 1.0# - NormalDistribution.ChiSquareCdf(result.ChiSquare, result.DegreesOfFreedom)
     End Sub
 
     ''' <summary>
@@ -1384,7 +1384,7 @@ Module SurvivalStatistics
             ' Dividing by a zero variance gives Infinity or NaN rather than an exception, so
             ' HasError is not set in that case.
             result.ChiSquare = (statistic ^ 2) / variance
-            result.PValue = 1.0# - NormalDistribution.ComputeLogRatio(result.ChiSquare, result.DegreesOfFreedom)
+            result.PValue = 1.0# - NormalDistribution.ChiSquareCdf(result.ChiSquare, result.DegreesOfFreedom)
         Catch ex
             GoTo err
         End Try

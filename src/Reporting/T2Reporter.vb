@@ -50,7 +50,7 @@ Friend NotInheritable Class T2Reporter
             ReportPrinter.WriteBlankLine(HeData)
             ProcedureSteps.WriteHeading(New Object() {"", "T-squared", "F", "DF1", "DF2", "Prob"}, HeData)
             ProcedureSteps.WriteCells(New Object() {"Hotelling", ValueFormatter.FormatValue(t2, valueFormat), ValueFormatter.FormatValue(f, valueFormat), count, n - count,
-                ValueFormatter.FormatValue(1 - NormalDistribution.ComputeRatio(f, count, n - count), valueFormat)}, HeData)
+                ValueFormatter.FormatValue(1 - NormalDistribution.FCdf(f, count, n - count), valueFormat)}, HeData)
             ReportPrinter.WriteSectionBreaks(HeData)
             ProcedureSteps.EndReport(panel, HeData)
         Catch

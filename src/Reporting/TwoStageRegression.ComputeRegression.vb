@@ -381,7 +381,7 @@ Namespace Reporting
             ' TempRow1, with Ken degrees of freedom.
             If Kc = 0 And TempRow1 > 0 Then
                 MatrixPrinter.ComputeQuadraticForm(_model.Ken, Diff, DiffVI, _model.HausmanX2)
-                _model.HausmanPr = 1.0 - NormalDistribution.ComputeLogRatio(_model.HausmanX2, CDbl(_model.Ken))
+                _model.HausmanPr = 1.0 - NormalDistribution.ChiSquareCdf(_model.HausmanX2, CDbl(_model.Ken))
             Else
                 _model.HausmanX2 = -1.7E+308
                 _model.HausmanPr = -1.7E+308

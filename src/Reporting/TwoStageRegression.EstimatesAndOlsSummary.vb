@@ -220,8 +220,8 @@ Partial Friend NotInheritable Class TwoStageRegression
                        ' 10/2 = 5.
                        Fx = _model.SSM / _model.DFM / (_model.SSE / _model.DFE)
                        Dim temp1 As Double = 1.0
-                       Dim Fp As Double = NormalDistribution.ComputeRatio(Fx, _model.DFM, _model.DFE)
-                       ' The probability shown is 1 minus the ComputeRatio result for this F and
+                       Dim Fp As Double = NormalDistribution.FCdf(Fx, _model.DFM, _model.DFE)
+                       ' The probability shown is 1 minus the FCdf result for this F and
                        ' these degrees of freedom.
                        Dim Pc As Double = temp1 - Fp
                        _rowValues(5) = ValueFormatter.FormatValue(Fx, _formatStrings(5))

@@ -65,7 +65,7 @@ Partial Friend NotInheritable Class TwoStageRegression
                     _rowValues(5) = ValueFormatter.FormatValue(temp1, _formatStrings(5))
                     ' Two-sided probability with the first-stage degrees of freedom of this
                     ' equation: if Scale gives 0.975 at |t|, p = 2 * (1 - 0.975) = 0.05.
-                    temp = 2 * (1 - NormalDistribution.Scale(Math.Abs(temp1), _model.DFEstg1(jj)))
+                    temp = 2 * (1 - NormalDistribution.TCdf(Math.Abs(temp1), _model.DFEstg1(jj)))
                     _rowValues(6) = ValueFormatter.FormatValue(temp, _formatStrings(6))
                 End If
                 ReportPrinter.Invoke(_rowValues(1), _printDecimals, _rowValues(2), _printDecimals, _rowValues(3), _printDecimals, _rowValues(4), _printDecimals, _rowValues(5), _printDecimals, _rowValues(6), _printDecimals, _report)

@@ -169,7 +169,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
         ElementCount = NodeCount - 1
 		If _parameters.FixedMeanInt = 0 Then ElementCount = ElementCount - 1 'Reduce by 1 for interval mean estimated
         If Precision = 0 Then ElementCount = ElementCount - 1 ' reduce again by 1 If sigma Is estimated
-		If ElementCount >= 1 Then Rebar = 1.0# - NormalDistribution.ComputeLogRatio(Axial, ElementCount) Else Rebar = 0.0#
+		If ElementCount >= 1 Then Rebar = 1.0# - NormalDistribution.ChiSquareCdf(Axial, ElementCount) Else Rebar = 0.0#
         ' Rebar below Deflection selects the first verdict string, otherwise the second. The two
         ' lines after follow the same rule with their own figures.
         If Rebar < Deflection Then

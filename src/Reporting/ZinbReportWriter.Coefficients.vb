@@ -97,7 +97,7 @@ Partial Friend NotInheritable Class ZinbReportWriter
 				x = z * z
 				tp = 1.0#
 				tz = 1.0#
-				Prob = tp - NormalDistribution.ComputeLogRatio(x, tz)
+				Prob = tp - NormalDistribution.ChiSquareCdf(x, tz)
 				' For example, Beta 0.5, SE 0.1 and ZAlpha 1.96 give limits of 0.304 and 0.696.
 				_rowValues(6) = ValueFormatter.FormatValue(model.Beta(t) - regSum.ZAlpha * y, NumberFormats(1))
 				_rowValues(7) = ValueFormatter.FormatValue(model.Beta(t) + regSum.ZAlpha * y, NumberFormats(1))

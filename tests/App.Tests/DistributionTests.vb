@@ -29,7 +29,7 @@ Public Class DistributionTests
     <Fact>
     Public Sub QuantilesMatchTables()
         Assert.Equal(-1.959964, NormalDistribution.ComputeNormalQuantile(0.025), 5)
-        Assert.Equal(2.228139, NormalDistribution.Difference(0.975, 10), 5)
+        Assert.Equal(2.228139, NormalDistribution.TQuantile(0.975, 10), 5)
         Assert.Equal(18.30704, NormalDistribution.ChiSquareQuantile(0.95, 10), 4)
         Assert.Equal(3.098391, NormalDistribution.FInverse(0.95, 3, 20), 5)
         Assert.Equal(3.877, NormalDistribution.RangeQuantile(0.95, 3, 10), 2)
@@ -37,9 +37,9 @@ Public Class DistributionTests
 
     <Fact>
     Public Sub TailsInvertTheQuantiles()
-        Assert.Equal(0.95, NormalDistribution.ComputeLogRatio(3.841459, 1), 6)
-        Assert.Equal(0.975, NormalDistribution.Scale(2.228139, 10), 6)
-        Assert.Equal(0.95, NormalDistribution.ComputeRatio(3.098391, 3, 20), 6)
+        Assert.Equal(0.95, NormalDistribution.ChiSquareCdf(3.841459, 1), 6)
+        Assert.Equal(0.975, NormalDistribution.TCdf(2.228139, 10), 6)
+        Assert.Equal(0.95, NormalDistribution.FCdf(3.098391, 3, 20), 6)
         Assert.Equal(0.95, NormalDistribution.RangeProbability(3.877, 3, 10), 3)
     End Sub
 
