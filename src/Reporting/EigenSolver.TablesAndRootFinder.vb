@@ -299,7 +299,7 @@ Partial Module EigenSolver
             ' Values and Probs are indexed from 1, so both need at least Count + 1 elements. When
             ' Count is 0 or less, nothing is written.
             For J = 1 To Count
-                Probs(J) = 1.0# - NormalDistribution.NormalCdfApprox(Values(J))
+                Probs(J) = 1.0# - NormalDistribution.NormalCdf(Values(J))
             Next J
         Else
             For J = 1 To Count

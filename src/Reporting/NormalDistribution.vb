@@ -17,10 +17,6 @@ Module NormalDistribution
         Return Dist.Normal.CDF(0, 1, z)
     End Function
 
-    Function NormalCdfApprox(ByVal z As Double) As Double
-        Return NormalCdf(z)
-    End Function
-
     Function ComputeNormalQuantile(ByVal p As Double) As Double
         Return Dist.Normal.InvCDF(0, 1, p)
     End Function
@@ -46,32 +42,12 @@ Module NormalDistribution
         Return Math.Log(-Math.Log(1 - p))
     End Function
 
-    Function NormalProbability(ByVal z As Double) As Double
-        Return ExtremeValueCdf(z)
-    End Function
-
-    Function PNormMacro(ByVal z As Double) As Double
-        Return ExtremeValueCdf(z)
-    End Function
-
-    Function RobustInv(ByVal p As Double) As Double
-        Return ExtremeValueQuantile(p)
-    End Function
-
     Function ComputeExtremeValueQuantile(ByVal p As Double) As Double
         Return ExtremeValueQuantile(p)
     End Function
 
     Function LogisticProbability(ByVal z As Double) As Double
         Return LogisticCdf(z)
-    End Function
-
-    Function PRayleighMacro(ByVal z As Double) As Double
-        Return LogisticCdf(z)
-    End Function
-
-    Function SevInv(ByVal p As Double) As Double
-        Return LogisticQuantile(p)
     End Function
 
     Function ComputeLogisticQuantile(ByVal p As Double) As Double
@@ -179,10 +155,6 @@ Module NormalDistribution
         Return FCdf(f, df1, df2)
     End Function
 
-    Function NFCDF(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
-        Return FCdf(f, df1, df2)
-    End Function
-
     Function FDistribution(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
         Return FCdf(f, df1, df2)
     End Function
@@ -229,10 +201,6 @@ Module NormalDistribution
     End Function
 
     Function FTstCrit(ByVal p As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
-        Return FInverse(p, df1, df2)
-    End Function
-
-    Function FTestPower(ByVal p As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
         Return FInverse(p, df1, df2)
     End Function
 
@@ -435,23 +403,7 @@ Module NormalDistribution
         Return TTestPower(tail, t, df, alpha)
     End Function
 
-    Function RoundOff(ByVal tail As Integer, ByVal t As Double, ByVal df As Double, ByVal alpha As Double) As Double
-        Return TTestPower(tail, t, df, alpha)
-    End Function
-
-    Function BetaTests(ByVal tail As Integer, ByVal t As Double, ByVal df As Double, ByVal alpha As Double) As Double
-        Return TTestPower(tail, t, df, alpha)
-    End Function
-
-    Function bnd(ByVal tail As Integer, ByVal t As Double, ByVal df As Double, ByVal alpha As Double) As Double
-        Return TTestPower(tail, t, df, alpha)
-    End Function
-
     Function TPower(ByVal tail As Integer, ByVal t As Double, ByVal df As Double, ByVal alpha As Double) As Double
-        Return TTestPower(tail, t, df, alpha)
-    End Function
-
-    Function PpfT(ByVal tail As Integer, ByVal t As Double, ByVal df As Double, ByVal alpha As Double) As Double
         Return TTestPower(tail, t, df, alpha)
     End Function
 

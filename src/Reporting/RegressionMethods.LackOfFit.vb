@@ -128,7 +128,7 @@ Partial Module RegressionMethods
                 If (lin.LOFSS >= 0 And lin.PureErrorMS > 0) Then
                     lin.LOFMS = lin.LOFSS / lin.DFLOF
                     lin.PureErrorF = lin.LOFMS / lin.PureErrorMS
-                    lin.PureErrorPr = 1 - NormalDistribution.NFCDF(lin.PureErrorF, lin.DFLOF, lin.PureErrorDF)
+                    lin.PureErrorPr = 1 - NormalDistribution.FCdf(lin.PureErrorF, lin.DFLOF, lin.PureErrorDF)
                 End If
             End If
 

@@ -196,7 +196,7 @@ Partial Friend Module RegressionMethods
 		For k = 0 To 1
 			If A.SeBeta(k) > 0 Then
 				A.TValue(k) = A.Beta(k) / A.SeBeta(k)
-				A.Power(k) = NormalDistribution.bnd(0, A.TValue(k), A.df, A.Alpha)
+				A.Power(k) = NormalDistribution.TTestPower(0, A.TValue(k), A.df, A.Alpha)
 				' Two-sided p-value. It is compared with Alpha below to choose the decision text.
 				A.TProb(k) = 2 * (1 - NormalDistribution.StudTProb(Math.Abs(A.TValue(k)), A.df))
 				If A.TProb(k) <= A.Alpha Then

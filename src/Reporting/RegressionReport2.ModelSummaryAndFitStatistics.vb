@@ -35,7 +35,7 @@ Namespace Reporting
                 _savedDfError = _analysis.DFe
                 ' The power uses 1 - AlphaTests, so alpha 0.05 gives 0.95. With no error degrees
                 ' of freedom, _probabilityValue keeps its previous value.
-                If _savedDfError > 0 Then _probabilityValue = NormalDistribution.FTestPower(1 - _analysis.AlphaTests, _savedNax, _savedDfError)
+                If _savedDfError > 0 Then _probabilityValue = NormalDistribution.FInverse(1 - _analysis.AlphaTests, _savedNax, _savedDfError)
             End If
 
             ' Model terms

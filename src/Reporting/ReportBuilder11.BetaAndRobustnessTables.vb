@@ -13,7 +13,7 @@ Partial Friend NotInheritable Class ReportBuilder11
 
       ReportSettings.PageLayout.OutputWidth = 8 + Offset
       _lineCount = 0
-      ' BetaTests below reads df, so it must hold the error degrees of freedom before the loop
+      ' TTestPower below reads df, so it must hold the error degrees of freedom before the loop
       ' starts.
       _regressionResult.df = _regressionResult.DFe
       ReportPrinter.AddSectionEntry(145, 13, _sectionIndex, _sections)
@@ -54,7 +54,7 @@ Partial Friend NotInheritable Class ReportBuilder11
          ' A t-value of exactly -1.7E+308 is treated as having no test. The decision note stays
          ' empty and BetaValue carries the same marker.
          If _regressionResult.Mat.TvBeta(_rowIndex) <> -1.7E+308 Then
-            BetaValue = NormalDistribution.BetaTests(0, _regressionResult.Mat.TvBeta(_rowIndex), _regressionResult.df, _regressionResult.AlphaTests)
+            BetaValue = NormalDistribution.TTestPower(0, _regressionResult.Mat.TvBeta(_rowIndex), _regressionResult.df, _regressionResult.AlphaTests)
             ' The comparison is inclusive, so p = 0.05 with AlphaTests = 0.05 gets the first note.
             If _regressionResult.Mat.TpBeta(_rowIndex) <= _regressionResult.AlphaTests Then
                BetaNote = StringTable.GetString(199614)

@@ -13,7 +13,7 @@ Namespace Reporting
 
             ReportSettings.PageLayout.OutputWidth = 8 + _offset
 
-            ' _model.df is set to DFe just below, and RoundOff in the row loop reads _model.df, so
+            ' _model.df is set to DFe just below, and TTestPower in the row loop reads _model.df, so
             ' that assignment has to stay ahead of the loop.
             _linesOnPage = 0
 
@@ -104,7 +104,7 @@ Namespace Reporting
                 ' -1.7E+308 marks a t value that is absent; in that case the adjusted value
                 ' carries the same marker and the label stays empty.
                 If (_model.Mat.TvBeta(_rowIndex) <> -1.7E+308) Then
-                    _adjustedValue = NormalDistribution.RoundOff(0, _model.Mat.TvBeta(_rowIndex), _model.df, _model.AlphaTests)
+                    _adjustedValue = NormalDistribution.TTestPower(0, _model.Mat.TvBeta(_rowIndex), _model.df, _model.AlphaTests)
 
                     ' A p value equal to AlphaTests takes the first label, the same as one below
                     ' it.

@@ -99,7 +99,7 @@ Partial Friend NotInheritable Class ReportBuilder5
         ReportSettings.PageLayout.OutputWidth = 8 + _baseOffset
 
         _linesOnPage = 0
-        ' The error degrees of freedom must be in df before PpfT reads _model.df below.
+        ' The error degrees of freedom must be in df before TTestPower reads _model.df below.
         _model.df = _model.DFe
 
         ReportPrinter.AddSectionEntry(145, 13, _sectionCount, _sectionLists)
@@ -204,7 +204,7 @@ Partial Friend NotInheritable Class ReportBuilder5
             ' A t-value of exactly -1.7E+308 skips the test: _betaValue gets the same value and
             ' the decision cell stays empty.
             If _model.Mat.TvBeta(_rowIndex) <> -1.7E+308 Then
-                _betaValue = NormalDistribution.PpfT(0, _model.Mat.TvBeta(_rowIndex), _model.df, _model.AlphaTests)
+                _betaValue = NormalDistribution.TTestPower(0, _model.Mat.TvBeta(_rowIndex), _model.df, _model.AlphaTests)
                 ' A probability equal to AlphaTests counts as meeting the level.
                 If (_model.Mat.TpBeta(_rowIndex) <= _model.AlphaTests) Then
                     _labelText = StringTable.GetString(199614)

@@ -77,7 +77,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
                     _rowValues(6) = Epsilon
                     Select Case CensorSettings.distribution
                         Case 4 To 5, 8
-                            Delta = NormalDistribution.NormalProbability(Epsilon)
+                            Delta = NormalDistribution.ExtremeValueCdf(Epsilon)
                             If Delta < 1.0# Then
                                 ' Cumulative hazard is -ln(1 - F); for example, F = 0.5 gives
                                 ' about 0.693. At F = 1 it would be infinite, so the cell is left

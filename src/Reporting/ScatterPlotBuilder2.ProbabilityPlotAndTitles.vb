@@ -66,11 +66,11 @@ Namespace Reporting
 				' the quantile at 0.
 				Select Case CensorSettings.distribution
 					Case 4, 5, 8
-						Quantiles(RowIndex) = NormalDistribution.RobustInv(CensorSettings.Percentiles(RowIndex))
+						Quantiles(RowIndex) = NormalDistribution.ExtremeValueQuantile(CensorSettings.Percentiles(RowIndex))
 					Case 1, 2, 3
 						Quantiles(RowIndex) = NormalDistribution.ComputeNormalQuantile(CensorSettings.Percentiles(RowIndex))
 					Case 6, 7
-						Quantiles(RowIndex) = NormalDistribution.SevInv(CensorSettings.Percentiles(RowIndex))
+						Quantiles(RowIndex) = NormalDistribution.LogisticQuantile(CensorSettings.Percentiles(RowIndex))
 				End Select
 			Next RowIndex
 

@@ -41,16 +41,16 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                                 ' Dividing by _inverseShape multiplies by the shape. For example,
                                 ' shape 2, scale e^3 and time e^4 give (4 - 3) / 0.5 = 2.
                                 _residualValue = (_inputValue - _logScale) / _inverseShape
-                                _logLikelihood = 1 - NormalDistribution.PNormMacro(_residualValue)
+                                _logLikelihood = 1 - NormalDistribution.ExtremeValueCdf(_residualValue)
                             Case 5
                                 _residualValue = (_inputValue - .wPP.Shape.Value) / .wPP.Scale.Value
-                                _logLikelihood = 1 - NormalDistribution.PNormMacro(_residualValue)
+                                _logLikelihood = 1 - NormalDistribution.ExtremeValueCdf(_residualValue)
                             Case 1, 2, 3
                                 _residualValue = (_inputValue - .wPP.Shape.Value) / .wPP.Scale.Value
                                 _logLikelihood = 1 - NormalDistribution.NormalCdf(_residualValue)
                             Case 6, 7
                                 _residualValue = (_inputValue - .wPP.Shape.Value) / .wPP.Scale.Value
-                                _logLikelihood = 1 - NormalDistribution.PRayleighMacro(_residualValue)
+                                _logLikelihood = 1 - NormalDistribution.LogisticCdf(_residualValue)
                             Case Else
                                 _logLikelihood = 1
                         End Select
