@@ -156,7 +156,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 					If XBars(TableColumns).Count = _chartParams.MaxCount Then
 						Damping = _chartParams.d3mc
 					Else
-						Damping = NormalDistribution.SigmaFactor(XBars(TableColumns).Count, Forces)
+						Damping = NormalDistribution.GetD3(XBars(TableColumns).Count, Forces)
 					End If
 					Deviation = Damping * _decimals(Columns, Cells)
 				Else
@@ -164,7 +164,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 						Spacing = _chartParams.f1mc
 					Else
 						YieldStress = NormalDistribution.CorrectionFactor(XBars(TableColumns).Count)
-						Spacing = NormalDistribution.RangeSigmaFactor(XBars(TableColumns).Count, YieldStress)
+						Spacing = NormalDistribution.GetF1(XBars(TableColumns).Count, YieldStress)
 					End If
 					_chartParams.Mean(Columns) = InfluenceLine(Columns, Cells)
 					Deviation = Spacing * _decimals(Columns, Cells)

@@ -81,7 +81,7 @@ Namespace Reporting
                         If XBars(Column).Count = ChartParams.MaxCount Then
                             Resistance = ChartParams.d3mc
                         Else
-                            Resistance = NormalDistribution.SigmaFactor(XBars(Column).Count, Weights)
+                            Resistance = NormalDistribution.GetD3(XBars(Column).Count, Weights)
                         End If
                         ' From here Quotient holds the spread distance, not the standard error.
                         ' Both X-bar blocks above must run before this line.
@@ -93,8 +93,8 @@ Namespace Reporting
                             ' f1mc.
                             MaxValue = ChartParams.f1mc
                         Else
-                            Shear = NormalDistribution.ShearValue(XBars(Column).Count)
-                            MaxValue = NormalDistribution.RangeFactor(XBars(Column).Count, Shear)
+                            Shear = NormalDistribution.GetC4(XBars(Column).Count)
+                            MaxValue = NormalDistribution.GetF1(XBars(Column).Count, Shear)
                         End If
                         ' Mean(SampleIndex) is overwritten with the spread center line. After this
                         ' routine it no longer holds the X-bar mean.

@@ -13,7 +13,7 @@ Partial Friend NotInheritable Class ChartBuilder2
 				Modulus = ChartParams.d3mc
 				Mass = Density
 				Capacity = NormalDistribution.ComputeRangeFactor(ChartParams.mincount(SampleIndex), Weights)
-				Temperature = NormalDistribution.ComputeRangeSpread(ChartParams.mincount(SampleIndex), Coordinates)
+				Temperature = NormalDistribution.GetD2(ChartParams.mincount(SampleIndex), Coordinates)
 				Velocity = MathHelper.Max(Mass, Temperature)
 				Area = Matrix(SampleIndex, Cluster)
 				OffsetY = Modulus * Plane(SampleIndex, Cluster)

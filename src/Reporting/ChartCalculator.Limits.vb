@@ -15,9 +15,9 @@ Partial Friend NotInheritable Class ChartCalculator
 					D3Multiplier = Parameters.d3mc
                     LowerLimitBase = SampleFactor
                     DampingRatio = _
-                        NormalDistribution.DefineD4(Parameters.mincount(LayoutRows), LowerFactorArray)
+                        NormalDistribution.GetD3(Parameters.mincount(LayoutRows), LowerFactorArray)
                     ScaleFactor = _
-                        NormalDistribution.PsiKPrime2(Parameters.mincount(LayoutRows), LowerBoundCoeffs)
+                        NormalDistribution.GetD2(Parameters.mincount(LayoutRows), LowerBoundCoeffs)
                     'for sigma (interim)
                     Clearance = MathHelper.Max(LowerLimitBase, ScaleFactor)
                     CenterLine = CenterTable(LayoutRows, ColumnIndex)

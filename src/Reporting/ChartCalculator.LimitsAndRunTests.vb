@@ -75,15 +75,15 @@ Namespace Reporting
                         If Bars(CurrentIndex).Count = Parameters.MaxCount Then
                             Stiffness = Parameters.d3mc
                         Else
-                            Stiffness = NormalDistribution.D4Factor(Bars(CurrentIndex).Count, LowerFactorArray)
+                            Stiffness = NormalDistribution.GetD3(Bars(CurrentIndex).Count, LowerFactorArray)
                         End If
                         ResultScale = Stiffness * SigmaFactorTable(LayoutRows, ColumnIndex)
                     Else
                         If Bars(CurrentIndex).Count = Parameters.MaxCount Then
                             Curvature = Parameters.f1mc
                         Else
-                            PlateThickness = NormalDistribution.D3Scale(Bars(CurrentIndex).Count)
-                            Curvature = NormalDistribution.D3Factor(Bars(CurrentIndex).Count, PlateThickness)
+                            PlateThickness = NormalDistribution.GetC4(Bars(CurrentIndex).Count)
+                            Curvature = NormalDistribution.GetF1(Bars(CurrentIndex).Count, PlateThickness)
                         End If
                         Parameters.Mean(LayoutRows) = CenterTableAlt(LayoutRows, ColumnIndex)
 

@@ -208,8 +208,8 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                     If Subgroups(SubgroupIndex).Count = Parameters.MaxCount Then
                         F1Mean = Parameters.f1mc
                     Else
-                        AdjustedMeanRatio = NormalDistribution.ChangeToDouble(Subgroups(SubgroupIndex).Count)
-                        F1Mean = NormalDistribution.D2Range(Subgroups(SubgroupIndex).Count, AdjustedMeanRatio)
+                        AdjustedMeanRatio = NormalDistribution.GetC4(Subgroups(SubgroupIndex).Count)
+                        F1Mean = NormalDistribution.GetF1(Subgroups(SubgroupIndex).Count, AdjustedMeanRatio)
                     End If
                     Parameters.Mean(Row) = MeanMatrix(Row, Column)
                     SigmaFactor = F1Mean * ScaleMatrix(Row, Column)

@@ -8,8 +8,8 @@ Namespace Reporting
                 If Parameters.RangeChart = 0 Then
                     ChartSigma = Parameters.d3mc
                     PrevSigma = PrevRangeValue
-                    MinCountMean = NormalDistribution.ScaleFactor(Parameters.mincount(Row), MinCountScale)
-                    PrevRangeSigma = NormalDistribution.WeightFactor(Parameters.mincount(Row), MinCountWeights)
+                    MinCountMean = NormalDistribution.GetD3(Parameters.mincount(Row), MinCountScale)
+                    PrevRangeSigma = NormalDistribution.GetD2(Parameters.mincount(Row), MinCountWeights)
                     RangeSigmaEstimate = MathHelper.Max(PrevSigma, PrevRangeSigma)
                     CenterLine = CenterMatrix(Row, Column)
                     SigmaSpan = ChartSigma * ScaleMatrix(Row, Column)
@@ -23,7 +23,7 @@ Namespace Reporting
                     PreviousCenter = LastCenter
                     F1Center = Parameters.f1mc
                     AdjustedFactor = NormalDistribution.AdjustmentFactor(Parameters.mincount(Row))
-                    F1Scale = NormalDistribution.SigmaFactor(Parameters.mincount(Row), AdjustedFactor)
+                    F1Scale = NormalDistribution.GetF1(Parameters.mincount(Row), AdjustedFactor)
                     AdjustedMeanRatio = MathHelper.Max(PreviousCenter, AdjustedFactor)
                     F1Mean = MathHelper.Max(F1Center, F1Scale)
                     CenterLine = MeanMatrix(Row, Column)

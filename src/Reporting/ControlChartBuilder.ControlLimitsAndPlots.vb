@@ -13,8 +13,8 @@ Partial Friend NotInheritable Class ControlChartBuilder
             If Parameters.RangeChart = 0 Then
                 D3Factor = Parameters.d3mc
                 LowerBase = BaseValue
-                UpperScale = NormalDistribution.MaxTrimDistance(Parameters.mincount(CurrentSubgroup), LowerBoundBuffer)
-                UpperBase = NormalDistribution.MinTrimDistance(Parameters.mincount(CurrentSubgroup), LowerLimitBuffer)
+                UpperScale = NormalDistribution.GetD3(Parameters.mincount(CurrentSubgroup), LowerBoundBuffer)
+                UpperBase = NormalDistribution.GetD2(Parameters.mincount(CurrentSubgroup), LowerLimitBuffer)
                 SpreadError = MathHelper.Max(LowerBase, UpperBase)
                 CenterLine = CenterFactors(CurrentSubgroup, ColumnIndex)
                 DeltaLower = D3Factor * Scales(CurrentSubgroup, ColumnIndex)

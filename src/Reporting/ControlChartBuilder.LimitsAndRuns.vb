@@ -66,15 +66,15 @@ Namespace Reporting
                If (XbarTypes(_chartIndex).Count = Parameters.MaxCount) Then
                   _d3Value = Parameters.d3mc
                Else
-                  _d3Value = NormalDistribution.GetD3d4(XbarTypes(_chartIndex).Count, LowerBoundBuffer)
+                  _d3Value = NormalDistribution.GetD3(XbarTypes(_chartIndex).Count, LowerBoundBuffer)
                End If
                _peakValue = _d3Value * Scales(CurrentSubgroup, ColumnIndex)
             Else                                                         'Use Range Chart Centerline
                If (XbarTypes(_chartIndex).Count = Parameters.MaxCount) Then
                   UpperMeanError = Parameters.f1mc
                Else
-                  MeanError = NormalDistribution.GetFmM(XbarTypes(_chartIndex).Count)
-                  UpperMeanError = NormalDistribution.GetD2d3(XbarTypes(_chartIndex).Count, MeanError)
+                  MeanError = NormalDistribution.GetC4(XbarTypes(_chartIndex).Count)
+                  UpperMeanError = NormalDistribution.GetF1(XbarTypes(_chartIndex).Count, MeanError)
                End If
                Parameters.Mean(CurrentSubgroup) = BottomValues(CurrentSubgroup, ColumnIndex)
                _peakValue = UpperMeanError * Scales(CurrentSubgroup, ColumnIndex)

@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
             Else
                 Thickness = Area
                 Velocity = _chartParams.f1mc
-                Inertia = NormalDistribution.SigmaFactor(_chartParams.mincount(Phase))
+                Inertia = NormalDistribution.GetC4(_chartParams.mincount(Phase))
                 Mass = NormalDistribution.SigmaDeviation(_chartParams.mincount(Phase), Inertia)
                 Moment = MathHelper.Max(Thickness, Inertia)
                 Density = MathHelper.Max(Velocity, Mass)

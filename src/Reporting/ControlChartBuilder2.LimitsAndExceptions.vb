@@ -65,7 +65,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 					If XbarTypes(TrialCount).Count = _chartParams.MaxCount Then
 						Lambda = _chartParams.d3mc
 					Else
-						Lambda = NormalDistribution.SigmaFactor(XbarTypes(TrialCount).Count, YValues)
+						Lambda = NormalDistribution.GetD3(XbarTypes(TrialCount).Count, YValues)
 					End If
 					Kurtosis = Lambda * GridG(Phase, _columnIndex)
 					
@@ -74,8 +74,8 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 					If XbarTypes(TrialCount).Count = _chartParams.MaxCount Then
 						Density = _chartParams.f1mc
 					Else
-						Moment = NormalDistribution.AdjustCount(XbarTypes(TrialCount).Count)
-						Density = NormalDistribution.RangeFactor(XbarTypes(TrialCount).Count, Moment)
+						Moment = NormalDistribution.GetC4(XbarTypes(TrialCount).Count)
+						Density = NormalDistribution.GetF1(XbarTypes(TrialCount).Count, Moment)
 					End If
 
 					_chartParams.Mean(Phase) = GridD(Phase, _columnIndex)

@@ -44,7 +44,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                 _d3Value = _chartParams.d3mc
                 _gammaFactor = _baselineEstimate
                 _pointY = NormalDistribution.LookupFactor(_chartParams.mincount(_currentSubgroup), _loadVector)
-                _alphaFactor = NormalDistribution.LookupSpread(_chartParams.mincount(_currentSubgroup), _lowerBoundBuffer)
+                _alphaFactor = NormalDistribution.GetD2(_chartParams.mincount(_currentSubgroup), _lowerBoundBuffer)
                 _combinedEstimate = MathHelper.Max(_gammaFactor, _alphaFactor)
                 _centerValue = _centerMatrix(_currentSubgroup, _chartKind)
                 _frequencyMax = _d3Value * _auxiliaryValues(_currentSubgroup, _chartKind)

@@ -620,16 +620,8 @@ Module NormalDistribution
         Return GetD2(n, table)
     End Function
 
-    Function D3Factor(ByVal n As Double, ByVal c4 As Double) As Double
-        Return GetF1(n, c4)
-    End Function
-
     Function RangeFactor(ByVal n As Double, ByVal table() As Double) As Double
         Return GetD2(n, table)
-    End Function
-
-    Function RangeFactor(ByVal n As Double, ByVal c4 As Double) As Double
-        Return GetF1(n, c4)
     End Function
 
     Function RangeSpreadFactor(ByVal n As Double, ByVal table() As Double) As Double
@@ -640,27 +632,7 @@ Module NormalDistribution
         Return GetD2(n, table)
     End Function
 
-    Function WeightFactor(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
-    Function ScaleFactor(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
     Function D3(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
-    Function D4Factor(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
-    Function DefineD4(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
-    Function PsiKPrime2(ByVal n As Double, ByVal table() As Double) As Double
         Return GetD2(n, table)
     End Function
 
@@ -672,40 +644,8 @@ Module NormalDistribution
         Return GetD2(n, table)
     End Function
 
-    Function GetSampleFactor(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
-    Function UnbiasFactor(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
     Function ComputeRangeFactor(ByVal n As Double, ByVal table() As Double) As Double
         Return GetD2(n, table)
-    End Function
-
-    Function ComputeRangeSpread(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
-    Function MaxTrimDistance(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
-    Function MinTrimDistance(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
-    Function SigmaFactor(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
-    Function SigmaFactor(ByVal n As Double) As Double
-        Return GetC4(n)
-    End Function
-
-    Function SigmaFactor(ByVal n As Double, ByVal c4 As Double) As Double
-        Return GetF1(n, c4)
     End Function
 
     Function RangeDeviation(ByVal n As Double, ByVal table() As Double) As Double
@@ -716,35 +656,7 @@ Module NormalDistribution
         Return GetD2(n, table)
     End Function
 
-    Function GetD3d4(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
     Function LookupFactor(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
-    Function LookupSpread(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
-    Function LowerFactorFor(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
-    Function UpperLimitFor(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
-    Function SeriesValue(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
-    Function PolynomialValue(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
-    Function UseD3Ratio(ByVal n As Double, ByVal table() As Double) As Double
         Return GetD2(n, table)
     End Function
 
@@ -776,15 +688,7 @@ Module NormalDistribution
         Return GetC4(n)
     End Function
 
-    Function AdjustCount(ByVal n As Double) As Double
-        Return GetC4(n)
-    End Function
-
     Function GetC4Factor(ByVal n As Double) As Double
-        Return GetC4(n)
-    End Function
-
-    Function RangeD2(ByVal n As Double) As Double
         Return GetC4(n)
     End Function
 
@@ -796,19 +700,7 @@ Module NormalDistribution
         Return GetC4(n)
     End Function
 
-    Function ShearValue(ByVal n As Double) As Double
-        Return GetC4(n)
-    End Function
-
     Function DefineC4(ByVal n As Double) As Double
-        Return GetC4(n)
-    End Function
-
-    Function D3Scale(ByVal n As Double) As Double
-        Return GetC4(n)
-    End Function
-
-    Function ChangeToDouble(ByVal n As Double) As Double
         Return GetC4(n)
     End Function
 
@@ -824,27 +716,7 @@ Module NormalDistribution
         Return GetC4(n)
     End Function
 
-    Function GetFmM(ByVal n As Double) As Double
-        Return GetC4(n)
-    End Function
-
     Function UnbiasingConstant(ByVal n As Double) As Double
-        Return GetC4(n)
-    End Function
-
-    Function F1Center(ByVal n As Double) As Double
-        Return GetC4(n)
-    End Function
-
-    Function CountFactor(ByVal n As Double) As Double
-        Return GetC4(n)
-    End Function
-
-    Function AdjustedCountFor(ByVal n As Double) As Double
-        Return GetC4(n)
-    End Function
-
-    Function ComputeRatio(ByVal n As Double) As Double
         Return GetC4(n)
     End Function
 
@@ -864,15 +736,7 @@ Module NormalDistribution
         Return GetF1(n, c4)
     End Function
 
-    Function GetD2Freedom(ByVal n As Double, ByVal c4 As Double) As Double
-        Return GetF1(n, c4)
-    End Function
-
     Function GetC4Spread(ByVal n As Double, ByVal c4 As Double) As Double
-        Return GetF1(n, c4)
-    End Function
-
-    Function RangeSigmaFactor(ByVal n As Double, ByVal c4 As Double) As Double
         Return GetF1(n, c4)
     End Function
 
@@ -881,10 +745,6 @@ Module NormalDistribution
     End Function
 
     Function DefineC5(ByVal n As Double, ByVal c4 As Double) As Double
-        Return GetF1(n, c4)
-    End Function
-
-    Function D2Range(ByVal n As Double, ByVal c4 As Double) As Double
         Return GetF1(n, c4)
     End Function
 
@@ -900,23 +760,11 @@ Module NormalDistribution
         Return GetF1(n, c4)
     End Function
 
-    Function GetD2d3(ByVal n As Double, ByVal c4 As Double) As Double
-        Return GetF1(n, c4)
-    End Function
-
     Function AdjustedConstant(ByVal n As Double, ByVal c4 As Double) As Double
         Return GetF1(n, c4)
     End Function
 
-    Function Ftn1(ByVal n As Double, ByVal c4 As Double) As Double
-        Return GetF1(n, c4)
-    End Function
-
     Function AdjustedSigmaFor(ByVal n As Double, ByVal c4 As Double) As Double
-        Return GetF1(n, c4)
-    End Function
-
-    Function ScaledCountFactor(ByVal n As Double, ByVal c4 As Double) As Double
         Return GetF1(n, c4)
     End Function
 

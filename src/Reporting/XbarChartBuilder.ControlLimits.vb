@@ -11,8 +11,8 @@ Partial Friend NotInheritable Class XbarChartBuilder
             If (_chartParams.RangeChart = 0) Then
                 D3Factor = _chartParams.d3mc
                 CurrentCenterBase = BaseSpread
-                LowerFactor = NormalDistribution.LowerFactorFor(_chartParams.mincount(ColumnIndex), LowerLimitValues)
-                UpperLimit = NormalDistribution.UpperLimitFor(_chartParams.mincount(ColumnIndex), MinCountValues)
+                LowerFactor = NormalDistribution.GetD3(_chartParams.mincount(ColumnIndex), LowerLimitValues)
+                UpperLimit = NormalDistribution.GetD2(_chartParams.mincount(ColumnIndex), MinCountValues)
                 SigmaValue = MathHelper.Max(CurrentCenterBase, UpperLimit)
                 CenterValue = CenterTable(ColumnIndex, SubIndex)
                 SigmaScaledLow = D3Factor * SigmaMultiplierTable(ColumnIndex, SubIndex)
@@ -23,7 +23,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
             Else
                 PreviousCenter = BaseCenter
                 F1MinCount = _chartParams.f1mc
-                AdjustedMinCount = NormalDistribution.AdjustedCountFor(_chartParams.mincount(ColumnIndex))
+                AdjustedMinCount = NormalDistribution.GetC4(_chartParams.mincount(ColumnIndex))
                 AdjustedSigma = NormalDistribution.AdjustedSigmaFor(_chartParams.mincount(ColumnIndex), AdjustedMinCount)
                 CenterUpperValue = MathHelper.Max(PreviousCenter, AdjustedMinCount)
                 UpperFactor = MathHelper.Max(F1MinCount, AdjustedSigma)

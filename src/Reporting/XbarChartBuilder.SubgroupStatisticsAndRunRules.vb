@@ -117,7 +117,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 					If ChartTypes(_barCount).Count = _chartParams.MaxCount Then
 						UpperFactor = _chartParams.f1mc
 					Else
-						CenterUpperValue = NormalDistribution.F1Center(ChartTypes(_barCount).Count)
+						CenterUpperValue = NormalDistribution.GetC4(ChartTypes(_barCount).Count)
 						UpperFactor = NormalDistribution.F1Factor(ChartTypes(_barCount).Count, CenterUpperValue)
 					End If
 

@@ -85,7 +85,7 @@ Friend NotInheritable Partial Class XbarChartBuilder2
 					If ChartStatistics(PointIndex).Count = ChartParameters.MaxCount Then
 						F1Estimate = ChartParameters.f1mc
 					Else
-						CountEstimate = NormalDistribution.AdjustCount(ChartStatistics(PointIndex).Count)
+						CountEstimate = NormalDistribution.GetC4(ChartStatistics(PointIndex).Count)
                         F1Estimate = NormalDistribution.F1Factor(ChartStatistics(PointIndex).Count, CountEstimate)
 					End If
 					ChartParameters.Mean(ChartIndex) = AlternateMeanTable(ChartIndex, ColumnIndex)
@@ -143,7 +143,7 @@ Friend NotInheritable Partial Class XbarChartBuilder2
 				Me.D3Constant = ChartParameters.d3mc
 				Me.RangeSpreadPrevious = Me.RangeSpreadBase
                 Me.MincountFactor = NormalDistribution.D3Factor(ChartParameters.mincount(Me.ChartIndex), Me.CountTable)
-                Me.SigmaLowerBound = NormalDistribution.WeightFactor(ChartParameters.mincount(Me.ChartIndex), Me.CountWeights)
+                Me.SigmaLowerBound = NormalDistribution.GetD2(ChartParameters.mincount(Me.ChartIndex), Me.CountWeights)
                 Me.SigmaValue = MathHelper.Max(Me.RangeSpreadPrevious, Me.SigmaLowerBound)
 				
 				Me.CenterValue = Me.MeanTable(Me.ChartIndex, Me.ColumnIndex)
@@ -159,7 +159,7 @@ Friend NotInheritable Partial Class XbarChartBuilder2
 				Me.PreviousCenter = Me.CenterBase
 				
 				Me.F1Constant = ChartParameters.f1mc
-                Me.MeanCountAdjusted = NormalDistribution.AdjustCount(ChartParameters.mincount(Me.ChartIndex))
+                Me.MeanCountAdjusted = NormalDistribution.GetC4(ChartParameters.mincount(Me.ChartIndex))
                 Me.MincountEstimate = NormalDistribution.F1Factor(ChartParameters.mincount(Me.ChartIndex), Me.MeanCountAdjusted)
 				
                 Me.CountEstimate = MathHelper.Max(Me.PreviousCenter, Me.MeanCountAdjusted)

@@ -631,12 +631,12 @@ Namespace Reporting
                     SigmaCombined = NormalDistribution.GetD2Constant(_chartParams.MaxCount, SampleValues)
                     CorrelationValue = NormalDistribution.GetD3Constant(_chartParams.MaxCount, SpreadTable)
                     CenterSpreadA = NormalDistribution.GetC4Constant(_chartParams.MaxCount)
-                    _chartParams.f1mc = NormalDistribution.GetD2Freedom(_chartParams.MaxCount, CenterSpreadA)
+                    _chartParams.f1mc = NormalDistribution.GetF1(_chartParams.MaxCount, CenterSpreadA)
                 Else
                     SigmaCombined = NormalDistribution.GetD2Constant(2, SampleValues)
                     CorrelationValue = NormalDistribution.GetD3Constant(2, SpreadTable)
                     CenterSpreadA = NormalDistribution.GetC4Constant(2)
-                    _chartParams.f1mc = NormalDistribution.GetD2Freedom(2, CenterSpreadA)
+                    _chartParams.f1mc = NormalDistribution.GetF1(2, CenterSpreadA)
                 End If
 
                 ' The within-subgroup variance needs more than one degree of freedom in the

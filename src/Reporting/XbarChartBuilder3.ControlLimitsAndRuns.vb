@@ -66,7 +66,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
                     If BarTypes(_subgroupIndex).Count = _chartParams.MaxCount Then
                         CorrelationValue = _chartParams.d3mc
                     Else
-                        CorrelationValue = NormalDistribution.UnbiasFactor(BarTypes(_subgroupIndex).Count, SpreadTable)
+                        CorrelationValue = NormalDistribution.GetD3(BarTypes(_subgroupIndex).Count, SpreadTable)
                     End If
                     ScatterOffset = CorrelationValue * FirstMatrix(FirstSection, ColumnCursor)
                 Else
@@ -74,8 +74,8 @@ Partial Friend NotInheritable Class XbarChartBuilder3
                     If BarTypes(_subgroupIndex).Count = _chartParams.MaxCount Then
                         ShiftValue = _chartParams.f1mc
                     Else
-                        CenterSpreadA = NormalDistribution.RangeD2(BarTypes(_subgroupIndex).Count)
-                        ShiftValue = NormalDistribution.RangeFactor(BarTypes(_subgroupIndex).Count, CenterSpreadA)
+                        CenterSpreadA = NormalDistribution.GetC4(BarTypes(_subgroupIndex).Count)
+                        ShiftValue = NormalDistribution.GetF1(BarTypes(_subgroupIndex).Count, CenterSpreadA)
                     End If
                     _chartParams.Mean(FirstSection) = MeanTable(FirstSection, ColumnCursor)
                     ScatterOffset = ShiftValue * FirstMatrix(FirstSection, ColumnCursor)

@@ -15,7 +15,7 @@ Namespace Reporting
                     D3Multiplier = _chartParams.d3mc
                     GapValue = SigmaBase
                     InterceptValue = NormalDistribution.GetSpreadFactor(_chartParams.mincount(FirstSection), SpreadTable)
-                    CenterValue = NormalDistribution.GetSampleFactor(_chartParams.mincount(FirstSection), SampleValues)
+                    CenterValue = NormalDistribution.GetD2(_chartParams.mincount(FirstSection), SampleValues)
                     SigmaCombined = MathHelper.Max(GapValue, CenterValue)
                     CenterValue2 = CenterTable(FirstSection, ColumnCursor)
                     LimitDeltaPrimary = D3Multiplier * FirstMatrix(FirstSection, ColumnCursor)

@@ -13,8 +13,8 @@ Friend NotInheritable Partial Class XbarChartCalculator
             If (_parameters.RangeChart = 0) Then
                 ChartD3Value = _parameters.d3mc
                 Factor = FirstStageBase
-                Yield = NormalDistribution.SeriesValue(_parameters.mincount(_rowIndex), Results)
-                Limit = NormalDistribution.PolynomialValue(_parameters.mincount(_rowIndex), Coefficients)
+                Yield = NormalDistribution.GetD3(_parameters.mincount(_rowIndex), Results)
+                Limit = NormalDistribution.GetD2(_parameters.mincount(_rowIndex), Coefficients)
                 Capacity = MathHelper.Max(Factor, Limit)
                 Stress = ControlLimitTable(_rowIndex, Anchor)
                 Angle = ChartD3Value * _sigmaTable(_rowIndex, Anchor)
@@ -27,8 +27,8 @@ Friend NotInheritable Partial Class XbarChartCalculator
             Else
                 Thickness = SecondStageBase
                 Force = _parameters.f1mc
-                Cover = NormalDistribution.CountFactor(_parameters.mincount(_rowIndex))
-                Displacement = NormalDistribution.ScaledCountFactor(_parameters.mincount(_rowIndex), Cover)
+                Cover = NormalDistribution.GetC4(_parameters.mincount(_rowIndex))
+                Displacement = NormalDistribution.GetF1(_parameters.mincount(_rowIndex), Cover)
                 Load = MathHelper.Max(Thickness, Cover)
                 Weight = MathHelper.Max(Force, Displacement)
                 Stress = Jacobian(_rowIndex, Anchor)

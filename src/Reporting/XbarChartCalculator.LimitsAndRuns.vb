@@ -111,7 +111,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
                     If XbarPoints(_segmentIndex).Count = _parameters.MaxCount Then
                         Elongation = _parameters.d3mc
                     Else
-                        Elongation = NormalDistribution.UseD3Ratio(XbarPoints(_segmentIndex).Count, Results)
+                        Elongation = NormalDistribution.GetD3(XbarPoints(_segmentIndex).Count, Results)
                     End If
 
                     Damping = Elongation * _sigmaTable(_rowIndex, Anchor)
@@ -120,8 +120,8 @@ Partial Friend NotInheritable Class XbarChartCalculator
                     If XbarPoints(_segmentIndex).Count = _parameters.MaxCount Then
                         Weight = _parameters.f1mc
                     Else
-                        Load = NormalDistribution.ComputeRatio(XbarPoints(_segmentIndex).Count)
-                        Weight = NormalDistribution.Ftn1(XbarPoints(_segmentIndex).Count, Load)
+                        Load = NormalDistribution.GetC4(XbarPoints(_segmentIndex).Count)
+                        Weight = NormalDistribution.GetF1(XbarPoints(_segmentIndex).Count, Load)
                     End If
 
                     _parameters.Mean(_rowIndex) = Jacobian(_rowIndex, Anchor)
