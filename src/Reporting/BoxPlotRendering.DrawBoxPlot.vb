@@ -552,7 +552,7 @@ Partial Module BoxPlotRendering
                     Call LegendDrawer.InitLegend(bp.BD.NumGrp2s, ShowLegendLines, bp.Legend)
                 End If
 
-                Call LegendDrawer.CopyLegendLabel(1, bp.Legend, g)
+                Call LegendDrawer.SetupLegend(1, bp.Legend, g)
                 Call DrawFormLegend(1, bp, g)
                 ' Entry is reallocated, and so cleared, between the two passes. Its size is the
                 ' count left by pass 1 plus 10 spare slots.

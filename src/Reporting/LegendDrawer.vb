@@ -57,10 +57,6 @@ Module LegendDrawer
         Next
     End Sub
 
-    Sub CopyLegendLabel(ByVal pass As Integer, ByRef legend As ScatterPlots.LegendType, ByRef g As Graphics)
-        SetupLegend(pass, legend, g)
-    End Sub
-
     Sub MeasureLegendTitle(ByVal pass As Integer, ByRef legend As ScatterPlots.LegendType, ByRef g As Graphics)
         SetupLegend(pass, legend, g)
     End Sub
