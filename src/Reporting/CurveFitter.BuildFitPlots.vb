@@ -363,7 +363,7 @@ Partial Friend NotInheritable Class CurveFitter
             FitSettings.FPT.Labels.YVarDataType = CellWriter.GetDataKind(Me.SelectedIndex)
 
             With TableRows(PlPtr)
-                Call GroupUpdater.UpdateGroup(FitSettings, MeanVector, VectorB, .ParagraphValues(0), OwnerPanel)
+                Call GroupUpdater.DoPlot(FitSettings, MeanVector, VectorB, .ParagraphValues(0), OwnerPanel)
             End With
         End If
         ProgressReporter.DoEvents()
@@ -392,7 +392,7 @@ Partial Friend NotInheritable Class CurveFitter
 
 
             With TableRows(PlPtr)
-                Call GroupUpdater.UpdateGroup(FitSettings, MeanVector, XVals, .ParagraphValues(0), OwnerPanel)
+                Call GroupUpdater.DoPlot(FitSettings, MeanVector, XVals, .ParagraphValues(0), OwnerPanel)
             End With
         End If
         ProgressReporter.DoEvents()

@@ -28,13 +28,13 @@ Partial Friend NotInheritable Class FitReportWriter2
                     Case 0
                         For R = 1 To D.NumXs
                             L = D.FPT.Model1(R)
-                            G(R) = GroupUpdater.EvalModel(D.FPT.Inn(L), X, D.FPT.Add(L), D.FPT.Mult(L))
+                            G(R) = GroupUpdater.TransformValue(D.FPT.Inn(L), X, D.FPT.Add(L), D.FPT.Mult(L))
                             If G(R) = -1.7E+308 Then S = 1
                         Next R
                     Case 1
                         For R = 1 To D.NumXs
                             L = D.FPT.Model1(R)
-                            G(R) = GroupUpdater.EvalModel(D.FPT.Inn(L), X, D.FPT.Add(L), D.FPT.Mult(L))
+                            G(R) = GroupUpdater.TransformValue(D.FPT.Inn(L), X, D.FPT.Add(L), D.FPT.Mult(L))
                             If G(R) = -1.7E+308 Then S = 1
                         Next R
                     ' Terms past InnNumerLimit are multiplied by Y so a ratio model can be fitted
@@ -42,7 +42,7 @@ Partial Friend NotInheritable Class FitReportWriter2
                     Case 2
                         For R = 1 To D.NumXs
                             L = D.FPT.Model1(R)
-                            W = GroupUpdater.EvalModel(D.FPT.Inn(L), X, D.FPT.Add(L), D.FPT.Mult(L))
+                            W = GroupUpdater.TransformValue(D.FPT.Inn(L), X, D.FPT.Add(L), D.FPT.Mult(L))
                             If W <> -1.7E+308 Then
                                 If L <= D.FPT.InnNumerLimit Then
                                     G(R) = W

@@ -541,7 +541,7 @@ Var01:
 
                 ProgressReporter.DoEvents()
                 'Print the plot
-                GroupUpdater.Ldmain3(Fit, Fit.XRaw, Fit.YRaw, Cells(EstInd).Values(0), _panelForm)
+                GroupUpdater.DoPlot(Fit, Fit.XRaw, Fit.YRaw, Cells(EstInd).Values(0), _panelForm)
                 ProgressReporter.DoEvents()
 
             End If
@@ -580,7 +580,7 @@ Var01:
 
                 ProgressReporter.DoEvents()
                 'Print the plot
-                GroupUpdater.Ldmain3(Fit, Fit.XRaw, Fit.YTran, Cells(EstInd).Values(0), _panelForm)
+                GroupUpdater.DoPlot(Fit, Fit.XRaw, Fit.YTran, Cells(EstInd).Values(0), _panelForm)
                 ProgressReporter.DoEvents()
 
             End If

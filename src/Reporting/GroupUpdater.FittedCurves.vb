@@ -216,19 +216,7 @@ Partial Module GroupUpdater
         UpdatePlot(sp, points, fit.FPT.NumPlots, fit.WmfName, inString, panel)
     End Sub
 
-    Sub Ldmain3(ByRef fit As FitModels.CFitType, ByVal x() As Double, ByVal y() As Double, ByRef inString As String, ByRef panel As FENBEFEN.PanelFrm)
-        DoPlot(fit, x, y, inString, panel)
-    End Sub
-
-    Sub UpdateGroup(ByRef fit As FitModels.CFitType, ByVal x() As Double, ByVal y() As Double, ByRef inString As String, ByRef panel As FENBEFEN.PanelFrm)
-        DoPlot(fit, x, y, inString, panel)
-    End Sub
-
     Sub PlotFitResults(ByRef fit As FitModels.CFitType, ByVal x() As Double, ByVal y() As Double, ByRef inString As String, ByRef panel As FENBEFEN.PanelFrm)
-        DoPlot(fit, x, y, inString, panel)
-    End Sub
-
-    Sub WriteSubfunctionPlot(ByRef fit As FitModels.CFitType, ByVal x() As Double, ByVal y() As Double, ByRef inString As String, ByRef panel As FENBEFEN.PanelFrm)
         DoPlot(fit, x, y, inString, panel)
     End Sub
 

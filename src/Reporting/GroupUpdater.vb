@@ -19,10 +19,6 @@ Partial Module GroupUpdater
         Return TransformValue(inn, x, add, mult)
     End Function
 
-    Public Function EvalModel(ByVal inn As Integer, ByVal x As Double, ByVal add As Double, ByVal mult As Double) As Double
-        Return TransformValue(inn, x, add, mult)
-    End Function
-
     Public Function InnF(ByVal inn As Integer, ByVal x As Double, ByVal add As Double, ByVal mult As Double) As Double
         Return TransformValue(inn, x, add, mult)
     End Function

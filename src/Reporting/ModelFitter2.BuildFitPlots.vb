@@ -240,7 +240,7 @@ Partial Friend NotInheritable Class ModelFitter2
             FitParameters.FPT.Labels.M = StringTable.GetString(567918) + FitParameters.FPT.Model
             FitParameters.FPT.Labels.XVarDataType = CellWriter.GetDataKind(ParamRowCount)
             FitParameters.FPT.Labels.YVarDataType = CellWriter.GetDataKind(ModelIndex)
-            Call GroupUpdater.WriteSubfunctionPlot(FitParameters, HessianDiag, ScratchVector, ScoreItems(stepPlotItem).ParagraphValues(0), OwnerPanel)
+            Call GroupUpdater.DoPlot(FitParameters, HessianDiag, ScratchVector, ScoreItems(stepPlotItem).ParagraphValues(0), OwnerPanel)
         End If
         Call ProgressReporter.DoEvents()
         If PrintColumn <> 0 Then 'Residual Scatterplot Subfunctions
@@ -264,7 +264,7 @@ Partial Friend NotInheritable Class ModelFitter2
             ' 0.
             FitParameters.FPT.Labels.XVarDataType = CType(If(FitParameters.FPT.XTransNo = 6, CInt(CellWriter.GetDataKind(ParamRowCount)), 0), DataTypes.DataKind)
             FitParameters.FPT.Labels.YVarDataType = CType(If(FitParameters.FPT.YTransNo = 6, CInt(CellWriter.GetDataKind(ModelIndex)), 0), DataTypes.DataKind)
-            Call GroupUpdater.WriteSubfunctionPlot(FitParameters, HessianDiag, XData, ScoreItems(residualPlotItem).ParagraphValues(0), OwnerPanel)
+            Call GroupUpdater.DoPlot(FitParameters, HessianDiag, XData, ScoreItems(residualPlotItem).ParagraphValues(0), OwnerPanel)
         End If 'Residual Scatterplot Subfunction
         Call ProgressReporter.DoEvents()
         If PageIndex <> 0 Then 'Plot Estimates Subfunctions
