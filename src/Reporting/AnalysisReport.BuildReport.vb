@@ -273,7 +273,7 @@ Partial Friend NotInheritable Class AnalysisReport
 		Bucket = Grids(12).ParagraphValues(0)
 		SectionCount = Grids(20).ParagraphValues(0)
 
-		' These four settings also trigger CalculateAllSections, vTable, WriteSensitivitySpecificityPlot and vDRRSTable
+		' These four settings also trigger CalculateAllSections, WriteRocCurve, WriteSensitivitySpecificityPlot and WriteSensitivityPlusSpecificityPlot
 		' later, and the flag is set before data preparation.
 		If (CBool((Grids(5).ParagraphValues(0) = 1) Or _
 			  (Grids(128).ParagraphValues(0) = 1) Or _
@@ -522,9 +522,9 @@ Partial Friend NotInheritable Class AnalysisReport
 			Next GroupCount
 		End If
 
-		If Grids(128).ParagraphValues(0) = 1 Then vTable()
+		If Grids(128).ParagraphValues(0) = 1 Then WriteRocCurve()
 		If Grids(138).ParagraphValues(0) = 1 Then WriteSensitivitySpecificityPlot()
-		If Grids(139).ParagraphValues(0) = 1 Then vDRRSTable()
+		If Grids(139).ParagraphValues(0) = 1 Then WriteSensitivityPlusSpecificityPlot()
 
 		If Attempts > 0 Then
 			HeTestKind.FirstSectionTitle = 1

@@ -53,7 +53,7 @@ Partial Friend NotInheritable Class AnalysisReport
     End Sub
 
     ''' <summary>The ROC curve of each group: sensitivity against 1 - specificity over the cutoffs.</summary>
-    Private Sub vTable()
+    Private Sub WriteRocCurve()
         LogLinearModelHelpers.WriteCutoffPlot(Parameters2, Function(sensitivity, specificity, cutoff) 1 - specificity, Function(sensitivity, specificity) {sensitivity}, Parameters2.ReportData.VLab(Parameters2.targetVarIndex), Attempts, GroupNames)
     End Sub
 
@@ -63,7 +63,7 @@ Partial Friend NotInheritable Class AnalysisReport
     End Sub
 
     ''' <summary>The sum of sensitivity and specificity of each group against the cutoff.</summary>
-    Private Sub vDRRSTable()
+    Private Sub WriteSensitivityPlusSpecificityPlot()
         LogLinearModelHelpers.WriteCutoffPlot(Parameters2, Function(sensitivity, specificity, cutoff) cutoff, Function(sensitivity, specificity) {sensitivity + specificity}, Parameters2.ReportData.VLab(Parameters2.targetVarIndex), Attempts, GroupNames)
     End Sub
 
