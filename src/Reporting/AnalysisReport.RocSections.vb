@@ -87,7 +87,7 @@ Partial Friend NotInheritable Class AnalysisReport
                 firstFalsePositives = Optimizer.FalsePositives
                 TopNF = Optimizer.TruePositives
             End If
-            CrossProducts.Calculate(Optimizer)
+            CrossProducts.ComputeRates(Optimizer)
             Deviance = Optimizer.TruePositives + Optimizer.FalsePositives + Optimizer.FalseNegatives + Optimizer.TrueNegatives
             ' Accuracy. It stays 0 when all four counts are zero, which avoids dividing by zero.
             If Deviance > 0.0# Then Deviance = (Optimizer.TruePositives + Optimizer.TrueNegatives) / Deviance

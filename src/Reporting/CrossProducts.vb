@@ -34,9 +34,5 @@ Module CrossProducts
         cell.Specificity = If(negatives > 0, cell.TrueNegatives / negatives, Missing)
     End Sub
 
-    Sub Calculate(ByRef cell As SectionVariable.ResultSet)
-        ComputeRates(cell)
-    End Sub
-
 End Module
 End Namespace
