@@ -328,10 +328,10 @@ Partial Friend NotInheritable Class RegressionReportBuilder
                     BuildBlankTable()
                 End If
                 If DefaultIndex <> 0 Then
-                    WriteSummaryTable()
+                    WriteVifTraceTable()
                 End If
                 If ColumnsTotal <> 0 Then
-                    PrintFrequencyTable()
+                    PrintCoefficientTraceTable()
                 End If
                 If CountOfPairs <> 0 Then
                     BuildFixedColumnTable()

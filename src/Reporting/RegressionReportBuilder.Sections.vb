@@ -5,12 +5,12 @@ Partial Friend NotInheritable Class RegressionReportBuilder
     ''' The variance inflation factors of the ridge trace as a table: one row per K, as the
     ''' second trace plot draws them.
     ''' </summary>
-    Private Sub WriteSummaryTable()
+    Private Sub WriteVifTraceTable()
         PrintTraceTable(StringTable.GetString(1246057) & GroupNames(VariableCount), 2)
     End Sub
 
     ''' <summary>The standardized coefficients of the ridge trace as a table, one row per K.</summary>
-    Private Sub PrintFrequencyTable()
+    Private Sub PrintCoefficientTraceTable()
         PrintTraceTable(StringTable.GetString(1182042) & GroupNames(VariableCount), 1)
     End Sub
 
