@@ -64,7 +64,7 @@ Partial Module BoxPlotRendering
         ''' group, formatted by group with more than one factor.
         ''' </summary>
         Private Sub Data_Defaults_Means_Symbol_Parameters()
-            Dim source As _ObjectFormatSource = RemoveSubgroupDimension(NumFactors, _ObjectFormatSource.SingleBase, _ObjectFormatSource.Group)
+            Dim source As _ObjectFormatSource = ChooseByFactorCount(NumFactors, _ObjectFormatSource.SingleBase, _ObjectFormatSource.Group)
             ErrBar.Sym.Defaults(1, _ObjectNumType.Group, source, 0, Color.Black, 100, 0, 140, 80)
             ErrBar.RawSym.Defaults(1, _ObjectNumType.Group, source, 0, Color.DarkGray, 70, 0, 140, 80)
         End Sub
@@ -129,7 +129,7 @@ Partial Module BoxPlotRendering
     Private Const Missing As Double = -1.7E+308
 
     ''' <summary>The first value with one factor, the second with more (with their subgroups).</summary>
-    Private Function RemoveSubgroupDimension(Of T)(ByVal numFactors As Integer, ByVal oneFactor As T, ByVal moreFactors As T) As T
+    Private Function ChooseByFactorCount(Of T)(ByVal numFactors As Integer, ByVal oneFactor As T, ByVal moreFactors As T) As T
         Return If(numFactors = 1, oneFactor, moreFactors)
     End Function
 
@@ -222,7 +222,7 @@ Partial Module BoxPlotRendering
     ''' crossbars; formatted by group with more than one factor.
     ''' </summary>
     Private Sub Defaults_BoxPlotParameter(ByVal numFactors As Integer, ByRef errBar As ErrorBarStructure)
-        Dim source As _ObjectFormatSource = RemoveSubgroupDimension(numFactors, _ObjectFormatSource.SingleBase, _ObjectFormatSource.Group)
+        Dim source As _ObjectFormatSource = ChooseByFactorCount(numFactors, _ObjectFormatSource.SingleBase, _ObjectFormatSource.Group)
         With errBar
             .CurrentVersion = 1
             .Active = 1
@@ -258,7 +258,7 @@ Partial Module BoxPlotRendering
     ''' when chosen).
     ''' </summary>
     Private Sub Defaults_DensityPlotParameter(ByVal numFactors As Integer, ByRef density As DensityParmsStructure)
-        Dim source As _ObjectFormatSource = RemoveSubgroupDimension(numFactors, _ObjectFormatSource.SingleBase, _ObjectFormatSource.Group)
+        Dim source As _ObjectFormatSource = ChooseByFactorCount(numFactors, _ObjectFormatSource.SingleBase, _ObjectFormatSource.Group)
         With density
             .Version = 0
             .Active = 1
@@ -281,7 +281,7 @@ Partial Module BoxPlotRendering
     ''' data (one per value for at most 10 distinct values).
     ''' </summary>
     Private Sub Defaults_HPPlotParameter(ByVal numFactors As Integer, ByRef hp As HistogramDefinitions.HistoParmsType)
-        Dim source As _ObjectFormatSource = RemoveSubgroupDimension(numFactors, _ObjectFormatSource.SingleBase, _ObjectFormatSource.Group)
+        Dim source As _ObjectFormatSource = ChooseByFactorCount(numFactors, _ObjectFormatSource.SingleBase, _ObjectFormatSource.Group)
         With hp.Histo
             .Version = 0
             .Active = 1

@@ -92,7 +92,7 @@ Partial Friend Module BoxPlotRendering
             '*************************************************
             'Globally Customized Symbols
             '*************************************************
-            Dim GroupHandle As Int32 = RemoveSubgroupDimension(NumFactors, 0, 2)
+            Dim GroupHandle As Int32 = ChooseByFactorCount(NumFactors, 0, 2)
             ' The three ErrBar flags below come after this call, so for means and difference
             ' inputs they override whatever it sets: symbol only, no border and no fill.
             Call Defaults_BoxPlotParameter(NumFactors, ErrBar)
@@ -363,7 +363,7 @@ Partial Friend Module BoxPlotRendering
 
             ' Same selector as GroupHandle. By NumFactors it either keeps the text chosen above or
             ' replaces it with the second string.
-            Change_Percentile_Legend_Label_Text = RemoveSubgroupDimension(NumFactors, Change_Percentile_Legend_Label_Text, GetString(566257))
+            Change_Percentile_Legend_Label_Text = ChooseByFactorCount(NumFactors, Change_Percentile_Legend_Label_Text, GetString(566257))
             Legend.Label.Defaults_Title(1, Change_Percentile_Legend_Label_Text)
             Legend.Label.Defaults_Font(5)
             Legend.Label2.Defaults_Title(0, GetString(28743))
@@ -411,7 +411,7 @@ Partial Friend Module BoxPlotRendering
             ' When NumFactors is not 1 the code below writes TLab(5) to TLab(8), so the selector
             ' has to yield 8 in that case or those writes fall outside the array. TLab(0) gets no
             ' text from the assignments below.
-            Legend.NumTLab = RemoveSubgroupDimension(NumFactors, 4, 8)
+            Legend.NumTLab = ChooseByFactorCount(NumFactors, 4, 8)
             ReDim Legend.TLab(Legend.NumTLab)
             For i = 0 To Legend.NumTLab
                 Call DefaultOneGroupByFactorLegend(2, i, Legend.TLab(i))
