@@ -105,7 +105,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 				End If
 
 				If Generation Then
-					Call WriteMeanLines()
+					Call WriteExceptionRows()
 				End If
 
 			End If

@@ -2,7 +2,7 @@ Namespace Reporting
 Partial Friend NotInheritable Class ControlChartBuilder2
 
     ''' <summary>The out-of-control points of phase Phase (ControlChartRules.WriteExceptionRows).</summary>
-    Private Sub WriteMeanLines()
+    Private Sub WriteExceptionRows()
         ControlChartRules.WriteExceptionRows(Phase, _chartParams, XbarTypes, Names, RightIndices(Phase), LeftIndices(Phase), IterationCount, Categories, _rulers, ZoneCount, Sections, HeadingInfo, _panel)
     End Sub
 
