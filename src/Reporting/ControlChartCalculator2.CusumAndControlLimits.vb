@@ -209,7 +209,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                         _combinedUpperSigma = _chartParams.f1mc
                     Else
                         _countScale = NormalDistribution.GetScaleFactor(_xbarPoints(_currentIndex).Count)
-                        _combinedUpperSigma = NormalDistribution.GetSigmaFactor(_xbarPoints(_currentIndex).Count, _countScale)
+                        _combinedUpperSigma = NormalDistribution.GetF1(_xbarPoints(_currentIndex).Count, _countScale)
                     End If
 
                     _chartParams.Mean(_currentSubgroup) = _altCenterMatrix(_currentSubgroup, _chartKind)

@@ -58,7 +58,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                 _momentY = _axialLoad
                 _dampingScale = _chartParams.f1mc
                 _shearLoad = NormalDistribution.UnbiasingConstant(_chartParams.mincount(_currentSubgroup))
-                _sampleSigma = NormalDistribution.AdjustedConstant(_chartParams.mincount(_currentSubgroup), _shearLoad)
+                _sampleSigma = NormalDistribution.GetF1(_chartParams.mincount(_currentSubgroup), _shearLoad)
                 _countScale = MathHelper.Max(_momentY, _shearLoad)
                 _combinedUpperSigma = MathHelper.Max(_dampingScale, _sampleSigma)
                 _centerValue = _altCenterMatrix(_currentSubgroup, _chartKind)

@@ -748,23 +748,11 @@ Module NormalDistribution
         Return GetF1(n, c4)
     End Function
 
-    Function GetSigmaFactor(ByVal n As Double, ByVal c4 As Double) As Double
-        Return GetF1(n, c4)
-    End Function
-
     Function StdevErrorFactor(ByVal n As Double, ByVal c4 As Double) As Double
         Return GetF1(n, c4)
     End Function
 
     Function SigmaDeviation(ByVal n As Double, ByVal c4 As Double) As Double
-        Return GetF1(n, c4)
-    End Function
-
-    Function AdjustedConstant(ByVal n As Double, ByVal c4 As Double) As Double
-        Return GetF1(n, c4)
-    End Function
-
-    Function AdjustedSigmaFor(ByVal n As Double, ByVal c4 As Double) As Double
         Return GetF1(n, c4)
     End Function
 

@@ -24,7 +24,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
                 PreviousCenter = BaseCenter
                 F1MinCount = _chartParams.f1mc
                 AdjustedMinCount = NormalDistribution.GetC4(_chartParams.mincount(ColumnIndex))
-                AdjustedSigma = NormalDistribution.AdjustedSigmaFor(_chartParams.mincount(ColumnIndex), AdjustedMinCount)
+                AdjustedSigma = NormalDistribution.GetF1(_chartParams.mincount(ColumnIndex), AdjustedMinCount)
                 CenterUpperValue = MathHelper.Max(PreviousCenter, AdjustedMinCount)
                 UpperFactor = MathHelper.Max(F1MinCount, AdjustedSigma)
                 CenterValue = F1CenterTable(ColumnIndex, SubIndex)
