@@ -43,8 +43,8 @@ Partial Friend NotInheritable Class BestSubsetSelector
 
         Data.DepVar = CInt(MathHelper.ReadDouble(LayerItems(125).Mat(0)))
         Data.YCol = CInt(MathHelper.ReadDouble(LayerItems(7).Mat(0)))
-        MathHelper.GetValues(LayerItems(169).Mat(0), Data.Prob, RightMargin)
-        MathHelper.GetValues(LayerItems(19).Mat(0), Data.ConstVar, RightMargin)
+        MathHelper.ParseNumber(LayerItems(169).Mat(0), Data.Prob, RightMargin)
+        MathHelper.ParseNumber(LayerItems(19).Mat(0), Data.ConstVar, RightMargin)
         ' The two-sided critical value, taken as the absolute value of the lower tail quantile.
         ' ConstVar 0.05 gives about 1.96.
         Data.X2Const = Math.Abs(NormalDistribution.ComputeNormalQuantile(Data.ConstVar / 2))

@@ -98,10 +98,6 @@ Module MathHelper
         ParseNumber(text, value, status)
     End Sub
 
-    Sub GetValues(ByVal text As String, ByRef value As Double, ByRef status As Integer)
-        ParseNumber(text, value, status)
-    End Sub
-
     Function fCEditVal(ByVal text As String) As Double
         Return ReadDouble(text)
     End Function
@@ -379,7 +375,7 @@ Module MathHelper
     End Function
 
     ''' <summary>The back-transform the callers pass kind 3 for: tanh, the inverse of Fisher's z.</summary>
-    Function TransformValue(ByVal kind As Integer, ByVal z As Double) As Double
+    Function HyperbolicTangent(ByVal kind As Integer, ByVal z As Double) As Double
         Return Math.Tanh(z)
     End Function
 

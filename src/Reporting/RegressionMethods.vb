@@ -400,8 +400,8 @@ Partial Module RegressionMethods
         FL = System.Math.Abs(NormalDistribution.ComputeNormalQuantile(RTVAL))
         FR = Z1 - FL * finvER
         FL = Z1 + FL * finvER
-        ZL = MathHelper.TransformValue(3, FR)
-        ZU = MathHelper.TransformValue(3, FL)
+        ZL = MathHelper.HyperbolicTangent(3, FR)
+        ZU = MathHelper.HyperbolicTangent(3, FL)
         If IFLAG = 0 Then
 
             ' CALCULATING THE CONFIDENCE LIMITS FOR T1 USING BISECTION
@@ -516,8 +516,8 @@ Partial Module RegressionMethods
             FL = FL * finvER
             FR = A - FL
             FL = A + FL
-            ZL = MathHelper.TransformValue(3, FR)
-            ZU = MathHelper.TransformValue(3, FL)
+            ZL = MathHelper.HyperbolicTangent(3, FR)
+            ZU = MathHelper.HyperbolicTangent(3, FL)
         End If
 
         '
@@ -578,8 +578,8 @@ Partial Module RegressionMethods
             FL = FL * finvER
             FR = A - FL
             FL = A + FL
-            ZL = MathHelper.TransformValue(3, FR)
-            ZU = MathHelper.TransformValue(3, FL)
+            ZL = MathHelper.HyperbolicTangent(3, FR)
+            ZU = MathHelper.HyperbolicTangent(3, FL)
             '
         End If
         '
