@@ -141,7 +141,7 @@ Module ModelBuilder
         findText = StringTable.GetString(50054)
         replaceText = StringTable.GetString(37189)
         Dim extraText As String = StringTable.GetString(36888)
-        text = StringSplitter.ReplaceRepeated(text, findText, replaceText, extraText)
+        text = StringSplitter.ReplaceBetween(text, findText, replaceText, extraText)
         extraText = StringTable.GetString(37148)
         findText = StringTable.GetString(37189)
         replaceText = StringTable.GetString(36888)

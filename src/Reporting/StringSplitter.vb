@@ -287,10 +287,6 @@ Partial Module StringSplitter
         Return ReplaceBetween(text, find, openMark, closeMark)
     End Function
 
-    Function ReplaceRepeated(ByVal text As String, ByVal find As String, ByVal openMark As String, ByVal closeMark As String) As String
-        Return ReplaceBetween(text, find, openMark, closeMark)
-    End Function
-
     Private Function ReplaceByDepth(ByVal text As String, ByVal find As String, ByVal replacement As String, ByVal openMark As String, ByVal closeMark As String, ByVal inside As Boolean) As String
         If text Is Nothing OrElse find = "" Then Return text
         Dim result As New Text.StringBuilder
