@@ -27,10 +27,6 @@ Module AxisDrawer
         If axis.Line.Group Is Nothing Then axis.Line.Defaults(FENBEFEN.Enums._ObjectNumType.One, FENBEFEN.Enums._LineDirection.Horizontal, 1, Color.Black)
     End Sub
 
-    Sub CopyAxisParameters(ByVal slot As Integer, ByRef axis As ScatterPlots.AxisParmsType)
-        InitializeAxis(slot, axis)
-    End Sub
-
     Sub PrepareAxis(ByVal slot As Integer, ByRef axis As ScatterPlots.AxisParmsType)
         InitializeAxis(slot, axis)
     End Sub
@@ -85,10 +81,6 @@ Module AxisDrawer
         showReference = If(referenceActive <> 0, 1, 0)
     End Sub
 
-    Sub CopyBonesAxisToLines(ByVal lineActive As Integer, ByVal referenceActive As Integer, ByRef showLine As Double, ByRef showReference As Double)
-        SetAxisVisibility(lineActive, referenceActive, showLine, showReference)
-    End Sub
-
     ''' <summary>The name of a pair of axes: the first axis title given, else the second.</summary>
     Sub SetAxisLabel(ByRef positionLabel As String, ByVal firstTitle As String, ByVal secondTitle As String)
         positionLabel = If(Len(firstTitle) > 0, firstTitle, secondTitle)
@@ -132,10 +124,6 @@ Module AxisDrawer
     ''' <summary>The color (ARGB) of a fill: its first color.</summary>
     Function FillStructureToArgb(ByVal fill As ScatterPlots.FillStructure) As Integer
         Return fill.Color
-    End Function
-
-    Function MatchColorObsolete(ByVal fill As ScatterPlots.FillStructure) As Integer
-        Return FillStructureToArgb(fill)
     End Function
 
     Function GetFillColor(ByVal fill As ScatterPlots.FillStructure) As Integer
@@ -230,17 +218,9 @@ Module AxisDrawer
         Next
     End Sub
 
-    Sub SetSubs(ByRef plot As ScatterPlots.ScatterPlotType, ByVal subsets As ScatterPlots.SPSubsType)
-        SetMargins(plot, subsets)
-    End Sub
-
     ''' <summary>Counts one more group as having its symbol assigned for the legend.</summary>
     Sub AssignGroupSymbol(ByRef plot As ScatterPlots.ScatterPlotType)
         plot.Legend.NumGroups = Math.Min(plot.Legend.NumGroups + 1, Math.Max(plot.PD.NumGroups, 1))
-    End Sub
-
-    Sub SetGroupStyle(ByRef plot As ScatterPlots.ScatterPlotType)
-        AssignGroupSymbol(plot)
     End Sub
 
     ''' <summary>

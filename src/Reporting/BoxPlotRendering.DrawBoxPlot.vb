@@ -167,10 +167,10 @@ Partial Module BoxPlotRendering
                 Call AxisUtil.SyncAxes(bp.Axis(bp.Meta.HiGrp), bp.Axis(bp.Meta.LoNum))
                 Call AxisUtil.SyncAxes(bp.Axis(bp.Meta.LoGrp), bp.Axis(bp.Meta.HiNum))
 
-                Call AxisDrawer.CopyAxisParameters(bp.Meta.HiGrp, bp.Axis(bp.Meta.HiGrp))
-                Call AxisDrawer.CopyAxisParameters(bp.Meta.LoGrp, bp.Axis(bp.Meta.LoGrp))
-                Call AxisDrawer.CopyAxisParameters(bp.Meta.LoNum, bp.Axis(bp.Meta.LoNum))
-                Call AxisDrawer.CopyAxisParameters(bp.Meta.HiNum, bp.Axis(bp.Meta.HiNum))
+                Call AxisDrawer.InitializeAxis(bp.Meta.HiGrp, bp.Axis(bp.Meta.HiGrp))
+                Call AxisDrawer.InitializeAxis(bp.Meta.LoGrp, bp.Axis(bp.Meta.LoGrp))
+                Call AxisDrawer.InitializeAxis(bp.Meta.LoNum, bp.Axis(bp.Meta.LoNum))
+                Call AxisDrawer.InitializeAxis(bp.Meta.HiNum, bp.Axis(bp.Meta.HiNum))
 
                 bp.BD.NumGroups = MathHelper.Max(BoxParm.SPL.NumGroups, 1)
                 bp.BD.NumGrp1s = MathHelper.Max(BoxParm.SPL.NumGrp1s, 1)
@@ -442,8 +442,8 @@ Partial Module BoxPlotRendering
                 ReDim Preserve BoxData(CountY)
 
                 'AXIS CONVERSION
-                Call AxisDrawer.CopyBonesAxisToLines(bp.Axis(bp.Meta.LoGrp).Line.Active, bp.Axis(bp.Meta.LoGrp).Ref.Active, bp.Meta.ShowAxis(bp.Meta.LoNum), bp.Meta.ShowAxis(bp.Meta.HiNum))
-                Call AxisDrawer.CopyBonesAxisToLines(bp.Axis(bp.Meta.LoNum).Line.Active, bp.Axis(bp.Meta.LoNum).Ref.Active, bp.Meta.ShowAxis(bp.Meta.LoGrp), bp.Meta.ShowAxis(bp.Meta.HiGrp))
+                Call AxisDrawer.SetAxisVisibility(bp.Axis(bp.Meta.LoGrp).Line.Active, bp.Axis(bp.Meta.LoGrp).Ref.Active, bp.Meta.ShowAxis(bp.Meta.LoNum), bp.Meta.ShowAxis(bp.Meta.HiNum))
+                Call AxisDrawer.SetAxisVisibility(bp.Axis(bp.Meta.LoNum).Line.Active, bp.Axis(bp.Meta.LoNum).Ref.Active, bp.Meta.ShowAxis(bp.Meta.LoGrp), bp.Meta.ShowAxis(bp.Meta.HiGrp))
 
                 bp.PD.LogScale(aBoxLong) = bp.Axis(bp.Meta.HiGrp).Scale
                 bp.PD.LogScale(aBoxNum) = bp.Axis(bp.Meta.LoNum).Scale

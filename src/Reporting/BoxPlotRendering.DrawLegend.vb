@@ -104,7 +104,7 @@ Namespace Reporting
 									tb.Color = BP.Legend.TLab(1).TxT.Color
 								Case 1
 									TempClass1 = LineStyles.GetLineInfoBoxPlotFP(1, Line.Line, BP.Box.Side(0).BoxFill)
-									tb.Color = AxisDrawer.MatchColorObsolete(TempClass1.Fill)
+									tb.Color = AxisDrawer.FillStructureToArgb(TempClass1.Fill)
 									tb.Transparency = TempClass1.Transparency
 							End Select
 
@@ -117,7 +117,7 @@ Namespace Reporting
 										tb.Color = BP.Legend.TLab(1).TxT.Color
 									Case 1
 										TempClass1 = LineStyles.GetLineInfoBoxPlotFP(1, Line.Line, BP.Box.Side(0).BoxFill)
-										tb.Color = AxisDrawer.MatchColorObsolete(TempClass1.Fill)
+										tb.Color = AxisDrawer.FillStructureToArgb(TempClass1.Fill)
 										tb.Transparency = TempClass1.Transparency
 								End Select
 							Else
@@ -409,7 +409,7 @@ Namespace Reporting
 														tb.Color = BP.Legend.TLab(1).TxT.Color
 													Case 1 ' PER THE TRACE
 														TempClass1 = LineStyles.GetLineInfoBoxPlotFP(groupCounter, Line.Line, BP.Box.Side(0).BoxFill)
-														tb.Color = AxisDrawer.MatchColorObsolete(TempClass1.Fill)
+														tb.Color = AxisDrawer.FillStructureToArgb(TempClass1.Fill)
 														tb.Transparency = TempClass1.Transparency
 												End Select
 											Else
@@ -684,7 +684,7 @@ Namespace Reporting
 														' own line info supplies the colour and
 														' transparency.
 														TempClass1 = LineStyles.GetLineInfoBoxPlotFP(groupCounter, Line.Line, BP.Box.Side(0).OutlierMildSymbols)
-														tb.Color = AxisDrawer.MatchColorObsolete(TempClass1.Fill)
+														tb.Color = AxisDrawer.FillStructureToArgb(TempClass1.Fill)
 														tb.Transparency = TempClass1.Transparency
 												End Select
 											Else

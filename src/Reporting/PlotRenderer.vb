@@ -340,7 +340,7 @@ Module PlotRenderer
             Do While ii > 15
                 ii = ii - 15
             Loop
-            AxisDrawer.SetGroupStyle(ScatterArray(1))
+            AxisDrawer.AssignGroupSymbol(ScatterArray(1))
         Next GroupNum
         AxisDrawer.SetSymbols(ScatterArray(1), sSymbols)
         ' X is clamped so the axis ends at height zero, where the leaves sit.
@@ -352,7 +352,7 @@ Module PlotRenderer
         ScatterArray(1).PD.YMax = YMaxVal
         ProgressReporter.DoEvents()
         AxisDrawer.OpenPlot(DeviceNum, ScatterArray(1), sSymbols, ScaleFont, SymbolCount, FontName)
-        AxisDrawer.SetSubs(ScatterArray(1), ss)
+        AxisDrawer.SetMargins(ScatterArray(1), ss)
         AxisDrawer.DrawAxes(DeviceNum, ScatterArray(1))
         AxisDrawer.DrawAxisLabels(DeviceNum, ScatterArray(1))
         AxisDrawer.DrawLegend(ScatterArray(1), sSymbols, SymbolCount)
