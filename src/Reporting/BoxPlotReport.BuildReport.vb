@@ -31,7 +31,7 @@ Partial Friend NotInheritable Class BoxPlotReport
         Cursor.Current = Cursors.WaitCursor
         ReportSettings.RulerCounter = 0
         Dim VPerm As Single = 0
-        RandomSource.SSRWS(VPerm)
+        RandomSource.Seed(VPerm)
         ValueTools.WriteRichTextBox(RespColGrpCol, _columnHeaders)
 
         _firstLabel = ValueFormatter.FormatValue(_cells(151).ParagraphValues(0), _mode)

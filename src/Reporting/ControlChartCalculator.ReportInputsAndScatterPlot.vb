@@ -21,7 +21,7 @@ Namespace Reporting
 
             ReportSettings.RulerCounter = 0
             Dim rdum As Single = 0
-            RandomSource.GetComputerFormats(rdum)
+            RandomSource.Seed(rdum)
 
             InitRulers()
 

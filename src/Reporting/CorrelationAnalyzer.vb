@@ -178,7 +178,7 @@ Namespace Reporting
             ' handler and the empty-list warning.
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
             ReportSettings.RulerCounter = 0
-            RandomSource.SetProgressbar(0.0!)
+            RandomSource.Seed(0.0!)
             InitializeRulers()
             ValueTools.ReadOptions(Lines, ColumnHeaders) 'Read in Options Grid
             Me.FooterText = ValueFormatter.GetFormat(ReportSections(169).VarValue(0), RowCount)

@@ -65,22 +65,6 @@ Module RandomSource
         Seed(seedValue)
     End Sub
 
-    Sub GetComputerFormats(ByVal seedValue As Double)
-        Seed(seedValue)
-    End Sub
-
-    Sub SSRWS(ByVal seedValue As Double)
-        Seed(seedValue)
-    End Sub
-
-    Sub SetProgressbar(ByVal seedValue As Double)
-        Seed(seedValue)
-    End Sub
-
-    Sub StartTiming(ByVal seedValue As Double)
-        Seed(seedValue)
-    End Sub
-
     Sub Initialize(ByVal text As String, ByRef seedValue As Integer)
         SeedFrom(text, seedValue)
     End Sub

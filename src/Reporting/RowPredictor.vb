@@ -416,7 +416,7 @@ Module RowPredictor
       Dim w0 As Double
       Dim i, cc2 As Integer
       Dim TimePeriod As Single = 0
-      RandomSource.StartTiming(TimePeriod)
+      RandomSource.Seed(TimePeriod)
       TNR = model.BT.Nb
       Range = model.NumRows.Used
       ' Allocate and save
