@@ -82,7 +82,7 @@ Partial Public NotInheritable Class Props2corr2014
                 Temp = StringTable.GetString(1197588)
                 Temp2 = StringTable.GetString(623777)
                 ' _maxWidth and _lineCount are used as indexes into _dataRows for the values
-                ' passed to CommonSectionInit3, so each case must keep its pair of adjacent
+                ' passed to ShowPlotForm, so each case must keep its pair of adjacent
                 ' indexes.
                 _maxWidth = 273
                 _lineCount = _maxWidth + 1
@@ -119,9 +119,9 @@ Partial Public NotInheritable Class Props2corr2014
             esString = _document.Ptt.Line2b
         End If
 
-        Call ReportWriter4.TwoWayTable(2, 2, x, r, RH, p2Label, Temp2, pTitle, Temp, esString, Z)
+        Call ReportWriter4.WriteInteractionPlot(2, 2, x, r, RH, p2Label, Temp2, pTitle, Temp, esString, Z)
 
-        Call ReportWriter4.CommonSectionInit3(Enums._FormType.TwoProportionsCorrelated, ReportWriter4.FormOption.None, 4, Z, _startIndex, _codes, _dataRows(_maxWidth).ParagraphValues(0), CInt(_dataRows(_lineCount).ParagraphValues(0)), _panel, _isEnabled)
+        Call ReportWriter4.ShowPlotForm(Enums._FormType.TwoProportionsCorrelated, ReportWriter4.FormOption.None, 4, Z, _startIndex, _codes, _dataRows(_maxWidth).ParagraphValues(0), CInt(_dataRows(_lineCount).ParagraphValues(0)), _panel, _isEnabled)
 
     End Sub
 

@@ -397,7 +397,7 @@ Partial Friend Class ReportBuilder21
         _selectionStart = 343
         _startOffset = 344
 
-        ReportWriter4.WriteSalesPlot(_decimalPlaces + 1, 2, plotData, celltitlesstr, cellrowlabelsstr, seriescstr, seriesrstr, xcol, yrow, ctitle, _boxPlotData)
+        ReportWriter4.WriteInteractionPlot(_decimalPlaces + 1, 2, plotData, celltitlesstr, cellrowlabelsstr, seriescstr, seriesrstr, xcol, yrow, ctitle, _boxPlotData)
 
         Call ReportWriter4.ShowPlotForm(FENBEFEN.Enums._FormType.BoxPlotSpread, 0, _lineWidth, _boxPlotData, _cycleCount, _itemNotes, _sectionItems(_selectionStart).Values(0), _sectionItems(_startOffset).Values(0), _panelForm, _isDirty)
 

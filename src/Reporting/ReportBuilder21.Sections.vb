@@ -34,7 +34,7 @@ Partial Friend NotInheritable Class ReportBuilder21
         Next RowIndex
         seriesNames = {"", StringTable.GetString(1292354), StringTable.GetString(1292385)}
 
-        ReportWriter4.WriteSalesPlot(_decimalPlaces, 2, plotData, itemNames, seriesNames, StringTable.GetString(1295276), StringTable.GetString(1295315), StringTable.GetString(1295350), yrow, "", _boxPlotData)
+        ReportWriter4.WriteInteractionPlot(_decimalPlaces, 2, plotData, itemNames, seriesNames, StringTable.GetString(1295276), StringTable.GetString(1295315), StringTable.GetString(1295350), yrow, "", _boxPlotData)
         Call ReportWriter4.ShowPlotForm(FENBEFEN.Enums._FormType.BoxPlotSpread, 0, _lineWidth, _boxPlotData, _frameIndex, _adjustmentNames, _sectionItems(346).Values(0), _sectionItems(347).Values(0), _panelForm, _isDirty)
     End Sub
 

@@ -117,19 +117,11 @@ Partial Module ReportWriter4
         box.SPL.NumRows = row
     End Sub
 
-    Sub WriteSalesPlot(ByVal count1 As Integer, ByVal count2 As Integer, ByVal table(,) As Double, ByVal names1() As String, ByVal names2() As String, ByVal name1 As String, ByVal responseName As String, ByVal name2 As String, ByVal title As String, ByVal subtitle As String, ByRef box As BoxPlotRendering.BoxPlotInStructure)
-        WriteInteractionPlot(count1, count2, table, names1, names2, name1, responseName, name2, title, subtitle, box)
-    End Sub
-
     Sub BuildBoxPlotStructure(ByVal count1 As Integer, ByVal count2 As Integer, ByVal table(,) As Double, ByVal names1() As String, ByVal names2() As String, ByVal name1 As String, ByVal responseName As String, ByVal name2 As String, ByVal title As String, ByVal subtitle As String, ByRef box As BoxPlotRendering.BoxPlotInStructure)
         WriteInteractionPlot(count1, count2, table, names1, names2, name1, responseName, name2, title, subtitle, box)
     End Sub
 
     Sub FillPlotStructure(ByVal count1 As Integer, ByVal count2 As Integer, ByVal table(,) As Double, ByVal names1() As String, ByVal names2() As String, ByVal name1 As String, ByVal responseName As String, ByVal name2 As String, ByVal title As String, ByVal subtitle As String, ByRef box As BoxPlotRendering.BoxPlotInStructure)
-        WriteInteractionPlot(count1, count2, table, names1, names2, name1, responseName, name2, title, subtitle, box)
-    End Sub
-
-    Sub TwoWayTable(ByVal count1 As Integer, ByVal count2 As Integer, ByVal table(,) As Double, ByVal names1() As String, ByVal names2() As String, ByVal name1 As String, ByVal responseName As String, ByVal name2 As String, ByVal title As String, ByVal subtitle As String, ByRef box As BoxPlotRendering.BoxPlotInStructure)
         WriteInteractionPlot(count1, count2, table, names1, names2, name1, responseName, name2, title, subtitle, box)
     End Sub
 
@@ -174,10 +166,6 @@ Partial Module ReportWriter4
     End Sub
 
     Sub WritePlotSection(ByVal formType As FENBEFEN.Enums._FormType, ByVal formOption As FormOption, ByVal numValues As Integer, ByRef box As BoxPlotRendering.BoxPlotInStructure, ByRef numPlots As Integer, ByRef fileNames() As String, ByRef inString As String, ByVal editInteractive As Integer, ByRef panel As FENBEFEN.PanelFrm, ByVal showWindow As Boolean)
-        ShowPlotForm(formType, formOption, numValues, box, numPlots, fileNames, inString, editInteractive, panel, showWindow)
-    End Sub
-
-    Sub CommonSectionInit3(ByVal formType As FENBEFEN.Enums._FormType, ByVal formOption As FormOption, ByVal numValues As Integer, ByRef box As BoxPlotRendering.BoxPlotInStructure, ByRef numPlots As Integer, ByRef fileNames() As String, ByRef inString As String, ByVal editInteractive As Integer, ByRef panel As FENBEFEN.PanelFrm, ByVal showWindow As Boolean)
         ShowPlotForm(formType, formOption, numValues, box, numPlots, fileNames, inString, editInteractive, panel, showWindow)
     End Sub
 
