@@ -145,7 +145,7 @@ Module ParameterOptimizer
     End Sub
 
     ''' <summary>The two parts of row's predicted value (see Predict), for the stored columns.</summary>
-    Sub SredbldXs6elm(ByVal mode As Integer, ByVal row As Integer, ByRef settings As SectionVariable.ReportData, ByRef matrix(,) As Double, ByRef upper As Double, ByRef lower As Double)
+    Sub PredictionParts(ByVal mode As Integer, ByVal row As Integer, ByRef settings As SectionVariable.ReportData, ByRef matrix(,) As Double, ByRef upper As Double, ByRef lower As Double)
         Predict(settings, matrix, row, TermBetas(settings), lower, upper)
     End Sub
 

@@ -174,7 +174,7 @@ Partial Friend NotInheritable Class ReportBuilder25
 
             If (_sectionIndex Mod 100) = 0 Then ProgressReporter.DoEvents()
 
-            ParameterOptimizer.SredbldXs6elm(1, _sectionIndex, _settings, _matrix, _maxDeviation, _minDeviation)
+            ParameterOptimizer.PredictionParts(1, _sectionIndex, _settings, _matrix, _maxDeviation, _minDeviation)
 
             ' A column index of zero or below means that column is not written.
             If _startIndex > 0 Then

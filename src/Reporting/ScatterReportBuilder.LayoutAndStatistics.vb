@@ -141,7 +141,7 @@ Partial Friend NotInheritable Class ScatterReportBuilder
 
             If (SectionIndex Mod 100) = 0 Then ProgressReporter.DoEvents()
 
-            ParameterOptimizer.SredbldXs6elm(1, SectionIndex, ChartDataSource, ValueMatrix, UpperLimit, LowerLimit)
+            ParameterOptimizer.PredictionParts(1, SectionIndex, ChartDataSource, ValueMatrix, UpperLimit, LowerLimit)
 
             ' A column index of zero or below means that column is not written.
             If GroupSize > 0 Then
