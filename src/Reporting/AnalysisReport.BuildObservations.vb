@@ -40,7 +40,7 @@ Namespace Reporting
                 End If
                 ' Rows rejected by the filter are only counted.
                 If FilterEngine.IsRowAllowed(RowIndex2) Then
-                    DataReader.Evaluate(RowIndex2, Parameters2.totalVars, Readings, RowValues, FilteredRowCount)
+                    CellWriter.ReadRecord(RowIndex2, Parameters2.totalVars, Readings, RowValues, FilteredRowCount)
                     IsMissing = 0
                     YMissingFlag = 0
                     FMissingFlag = 0

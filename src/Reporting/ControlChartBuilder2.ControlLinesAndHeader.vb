@@ -156,11 +156,11 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 			End If
 			' Column 1 receives the mean. Column 2 receives the range or the SD, matching the
 			' chart type.
-			DataReader.AdjustValue(XbarTypes(ReplicateCount).xbar, 1, 1, XbarTypes(ReplicateCount).Row, Groups, IndexGrid)
+			DataReader.StoreValue(XbarTypes(ReplicateCount).xbar, 1, 1, XbarTypes(ReplicateCount).Row, Groups, IndexGrid)
 			If _chartParams.RangeChart = 0 Then
-				DataReader.AdjustValue(XbarTypes(ReplicateCount).Range, 2, 1, XbarTypes(ReplicateCount).Row, Groups, IndexGrid)
+				DataReader.StoreValue(XbarTypes(ReplicateCount).Range, 2, 1, XbarTypes(ReplicateCount).Row, Groups, IndexGrid)
 			Else
-				DataReader.AdjustValue(XbarTypes(ReplicateCount).SD, 2, 1, XbarTypes(ReplicateCount).Row, Groups, IndexGrid)
+				DataReader.StoreValue(XbarTypes(ReplicateCount).SD, 2, 1, XbarTypes(ReplicateCount).Row, Groups, IndexGrid)
 			End If
 		Next ReplicateCount
 	End Sub

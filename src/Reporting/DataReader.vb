@@ -16,15 +16,11 @@ Module DataReader
         Return CellWriter.GetCount()
     End Function
 
-    Sub Evaluate(ByVal row As Integer, ByVal count As Integer, ByRef vars() As DataTypes.ValueType, ByRef values() As Object, ByRef missingCount As Integer)
-        CellWriter.ReadRecord(row, count, vars, values, missingCount)
-    End Sub
-
     Sub ReadVariables(ByVal spec As String, ByVal listwise As Integer, ByVal defaultReference As Integer, ByRef count As Integer, ByRef factors() As Factors.FactorType)
         CellWriter.ReadVariables(spec, listwise, defaultReference, count, factors)
     End Sub
 
-    Sub AdjustValue(ByVal value As Double, ByVal item As Integer, ByVal index As Integer, ByVal row As Integer, ByRef counts() As Integer, ByRef columns(,) As Integer)
+    Sub StoreValue(ByVal value As Double, ByVal item As Integer, ByVal index As Integer, ByVal row As Integer, ByRef counts() As Integer, ByRef columns(,) As Integer)
         CellWriter.ConvertValue(value, item, index, row, counts, columns)
     End Sub
 
