@@ -121,10 +121,10 @@ Partial Friend NotInheritable Class ReportBuilder9
 		ReDim _dimensions(10)
 		Number18 = 20
 		If Number110 = 1 Then
-			ModelCriterion()
+			ReadOneResponse()
 			If Len(Text18) > 0 Then Exit Sub
 		Else
-			SetFactorFields()
+			ReadSeveralResponses()
 			If Len(Text18) > 0 Then Exit Sub
 		End If
 

@@ -5,12 +5,12 @@ Partial Friend NotInheritable Class ReportBuilder9
     ''' One response: the part factor gives the rows of the study and the operator factor
     ''' (entry 6, when one was chosen) the columns of _values; without it there is one column.
     ''' </summary>
-    Private Sub ModelCriterion()
+    Private Sub ReadOneResponse()
         ReadStudyData(Number109 > 0)
     End Sub
 
     ''' <summary>Several responses: each response column is one operator (column of _values).</summary>
-    Private Sub SetFactorFields()
+    Private Sub ReadSeveralResponses()
         ReadStudyData(False)
     End Sub
 
