@@ -149,7 +149,7 @@ Namespace Reporting
 
 			If [Step] <> 0 Then
 				' This output is written even when no pairs exist, before the early exit below.
-				Outputs.WriteTwoSampleTest(TwoSampleTest, PooledStats.N, ResultsStore.Upper, Deviations, _panelForm)
+				Outputs.ComputeT2(TwoSampleTest, PooledStats.N, ResultsStore.Upper, Deviations, _panelForm)
 			End If
 
 			If GroupOne.N <= 0 Then

@@ -50,11 +50,6 @@ Module Outputs
         control.MCProb = atLeast / control.MCSamples
     End Sub
 
-    ''' <summary>The paired procedure's test: ComputeT2 of the differences against the hypothesized difference.</summary>
-    Sub WriteTwoSampleTest(ByRef control As SectionVariable.T2Type, ByVal count As Double, ByVal hypothesized As Double, ByRef differences() As Double, ByRef panel As FENBEFEN.PanelFrm)
-        ComputeT2(control, count, hypothesized, differences, panel)
-    End Sub
-
     ''' <summary>n times the squared mean of the deviations over their variance; group gets their mean, sum of squares and variance.</summary>
     Private Function OneSampleT2(ByRef deviations() As Double, ByVal n As Integer, ByRef group As SectionVariable.T2GroupType) As Double
         Dim mean As Double = 0, squares As Double = 0
