@@ -14,8 +14,8 @@ Namespace Reporting
                     With calculator
                         .Push(150, 110)
                         lines(173) = .BuildHeadingPanel("Variables", 0, 0, 0)
-                        lines(85) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "First", "", 0, 3, 400, 0, 0, "", 0, 0)
-                        lines(86) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Second", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(85) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, "First", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(86) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, "Second", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(174) = .BuildHeadingPanel("Tests", 0, 0, 0)
                         lines(151) = .BuildButton(_ButtonType.Combo_4, "Confidence", "95", 0, 0, 120, 0, 0, "", 0, 0, 0)
                         lines(89) = .BuildButton(_ButtonType.Combo_4, "Alpha", "0.05", 0, 0, 120, 0, 0, "", 0, 0, 0)
@@ -56,7 +56,7 @@ Namespace Reporting
                     With calculator
                         .Push(150, 110)
                         lines(25) = .BuildHeadingPanel("Variables", 0, 0, 0)
-                        lines(1) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(1) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(20) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Row label", "", 0, 200, 0, 0, "", 0, 0, 0)
                         lines(21) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Second label", "", 0, 200, 0, 0, "", 0, 0, 0)
                         lines(26) = .BuildHeadingPanel("Missing values", 0, 0, 0)
@@ -88,7 +88,7 @@ Namespace Reporting
                     ReDim lines(count)
                     With calculator
                         .Push(130, 110)
-                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(1) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(2) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Confidence level", "95", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                         lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Percentile method (1-5)", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                         lines(4) = .BuildCheckBox("Stem-and-leaf plot", 1, 0, 0, "", 0, 0)
@@ -101,9 +101,9 @@ Namespace Reporting
                     With calculator
                         .Push(150, 110)
                         lines(132) = .BuildHeadingPanel("Variables", 0, 0, 0)
-                        lines(1) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Response", "", 0, 3, 400, 0, 0, "", 0, 0)
-                        lines(3) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Factors", "", 0, 3, 400, 0, 0, "", 0, 0)
-                        lines(2) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Blocks", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(1) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, "Response", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(3) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, "Factors", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(2) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, "Blocks", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(133) = .BuildHeadingPanel("Model", 0, 0, 0)
                         lines(7) = .BuildSizedButton(_ButtonType.TextBox_3, "Interactions (0 none, 1 two, 2 three, 3 all)", "3", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                         lines(4) = .BuildSizedButton(_ButtonType.TextBox_3, "Pooled terms", "", 0, 0, 300, 0, 0, "", 0, 0, 0, 0)
@@ -140,8 +140,8 @@ Namespace Reporting
                         Next
                         lines(8) = .BuildSizedButton(_ButtonType.TextBox_3, "Y label", "", 0, 0, 200, 0, 0, "", 0, 0, 0, 0)
                         lines(9) = .BuildSizedButton(_ButtonType.TextBox_3, "Y note", "", 0, 0, 200, 0, 0, "", 0, 0, 0, 0)
-                        lines(35) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Covariates", "", 0, 3, 400, 0, 0, "", 0, 0)
-                        lines(130) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Labels", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(35) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, "Covariates", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(130) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, "Labels", "", 0, 3, 400, 0, 0, "", 0, 0)
                         .Push(150, 110)
                         lines(141) = .BuildHeadingPanel("Model", 0, 0, 0)
                         lines(67) = .BuildSizedButton(_ButtonType.TextBox_3, "Model", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)

@@ -13,8 +13,8 @@ Namespace Reporting
                     ReDim lines(count)
                     With calculator
                         .Push(130, 110)
-                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Responses", "", 0, 3, 400, 0, 0, "", 0, 0)
-                        lines(2) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Factors", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(1) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Responses", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(2) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Factors", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                     End With
                 Case 2
@@ -24,13 +24,13 @@ Namespace Reporting
                     With calculator
                         .Push(150, 110)
                         lines(142) = .BuildHeadingPanel("Variables", 0, 0, 0)
-                        lines(1) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Responses", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(1) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, "Responses", "", 0, 3, 400, 0, 0, "", 0, 0)
                         ' Factor k: its variable in cell 3k - 1, its comparisons switch in cell 3k + 1.
                         For k As Integer = 1 To 10
                             lines(3 * k - 1) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Factor " & k, "", 0, 200, 0, 0, "", 0, 0, 0)
                             lines(3 * k + 1) = .BuildCheckBox("Compare means", 0, 0, 0, "", 0, 0)
                         Next
-                        lines(130) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Covariates", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(130) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, "Covariates", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(143) = .BuildHeadingPanel("Model", 0, 0, 0)
                         lines(131) = .BuildSizedButton(_ButtonType.TextBox_3, "Terms (0 all, 1-4 largest order, 5 custom)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                         lines(132) = .BuildSizedButton(_ButtonType.TextBox_3, "Custom model", "", 0, 0, 400, 0, 0, "", 0, 0, 0, 0)
@@ -70,7 +70,7 @@ Namespace Reporting
                     ReDim lines(count)
                     With calculator
                         .Push(130, 110)
-                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Factors", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(1) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Factors", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Frequency variable", "", 0, 400, 0, 0, "", 0, 0, 0)
                         lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Model order", "2", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                         lines(4) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
@@ -81,7 +81,7 @@ Namespace Reporting
                     ReDim lines(count)
                     With calculator
                         .Push(130, 110)
-                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Responses", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(1) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Responses", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Factor", "", 0, 400, 0, 0, "", 0, 0, 0)
                         lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                     End With
@@ -92,10 +92,10 @@ Namespace Reporting
                     With calculator
                         .Push(150, 110)
                         lines(100) = .BuildHeadingPanel("Variables", 0, 0, 0)
-                        lines(1) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Responses", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(1) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, "Responses", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(2) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Factor", "", 0, 200, 0, 0, "", 0, 0, 0)
                         lines(48) = .BuildCheckBox("Columns as groups", 0, 0, 0, "", 0, 0)
-                        lines(50) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Columns", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(50) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, "Columns", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(101) = .BuildHeadingPanel("Options", 0, 0, 0)
                         lines(8) = .BuildButton(_ButtonType.Combo_4, "Alpha", "0.05", 0, 0, 120, 0, 0, "", 0, 0, 0)
                         lines(121) = .BuildButton(_ButtonType.Combo_4, "Normality alpha", "0.2", 0, 0, 120, 0, 0, "", 0, 0, 0)
@@ -149,7 +149,7 @@ Namespace Reporting
                     ReDim lines(count)
                     With calculator
                         .Push(200, 110)
-                        lines(1) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(1) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(2) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Row labels", "", 0, 200, 0, 0, "", 0, 0, 0)
                         lines(13) = .BuildSubHeadingPanel("Linkage: 0 single, 1 complete, 2 simple average, 3 group average, 4 median, 5 centroid, 6 Ward", 0, 0, 0, 0)
                         lines(3) = .BuildSizedButton(_ButtonType.TextBox_3, "Linkage", "3", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
@@ -170,7 +170,7 @@ Namespace Reporting
                     ReDim lines(count)
                     With calculator
                         .Push(200, 110)
-                        lines(1) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(1) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(2) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Row labels", "", 0, 200, 0, 0, "", 0, 0, 0)
                         lines(3) = .BuildButton(_ButtonType.Combo_4, "Clusters", "2", 0, 0, 110, 0, 0, "", 0, 0, 0)
                         lines(4) = .BuildButton(_ButtonType.Combo_4, "Fuzzifier", "2", 0, 0, 110, 0, 0, "", 0, 0, 0)
@@ -189,7 +189,7 @@ Namespace Reporting
                     ReDim lines(count)
                     With calculator
                         .Push(200, 110)
-                        lines(1) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(1) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(2) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Row labels", "", 0, 200, 0, 0, "", 0, 0, 0)
                         lines(3) = .BuildButton(_ButtonType.Combo_4, "Clusters", "3", 0, 0, 110, 0, 0, "", 0, 0, 0)
                         lines(4) = .BuildButton(_ButtonType.Combo_4, "Maximum iterations", "20", 0, 0, 110, 0, 0, "", 0, 0, 0)
@@ -206,7 +206,7 @@ Namespace Reporting
                     ReDim lines(count)
                     With calculator
                         .Push(200, 110)
-                        lines(1) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(1) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(2) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Row labels", "", 0, 200, 0, 0, "", 0, 0, 0)
                         lines(3) = .BuildButton(_ButtonType.Combo_4, "Clusters", "2", 0, 0, 110, 0, 0, "", 0, 0, 0)
                         lines(4) = .BuildSizedButton(_ButtonType.TextBox_3, "Distance (0 Euclidean, 1 Manhattan)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
@@ -224,7 +224,7 @@ Namespace Reporting
                     With calculator
                         .Push(200, 110)
                         lines(1) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Y variable", "", 0, 200, 0, 0, "", 0, 0, 0)
-                        lines(2) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "X variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(2) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, "X variables", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(3) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Row labels", "", 0, 200, 0, 0, "", 0, 0, 0)
                         lines(4) = .BuildButton(_ButtonType.Combo_4, "Clusters", "2", 0, 0, 110, 0, 0, "", 0, 0, 0)
                         lines(5) = .BuildButton(_ButtonType.Combo_4, "Maximum iterations", "50", 0, 0, 110, 0, 0, "", 0, 0, 0)

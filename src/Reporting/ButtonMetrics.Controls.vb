@@ -87,9 +87,9 @@ Partial Module ButtonMetrics
             Return BuildControlLine(buttonType, caption, valueText, 0, groupIndex, tag, width, left, top, size, span, minimum, 0)
         End Function 'BuildPlainControl
 
-        Public Function BuildCheckedControl(ByVal buttonType As _ButtonType, ByVal caption As String, ByVal valueText As String, ByVal groupIndex As Int32, Optional ByVal lines As Int32 = 0, Optional ByVal width As Int32 = 0, Optional ByVal left As Int32 = 0, Optional ByVal top As Int32 = 0, Optional ByVal tag As String = "", Optional ByVal span As Int32 = 0, Optional ByVal minimum As Int32 = 0) As String
+        Public Function BuildVariableTextBox(ByVal buttonType As _ButtonType, ByVal caption As String, ByVal valueText As String, ByVal groupIndex As Int32, Optional ByVal lines As Int32 = 0, Optional ByVal width As Int32 = 0, Optional ByVal left As Int32 = 0, Optional ByVal top As Int32 = 0, Optional ByVal tag As String = "", Optional ByVal span As Int32 = 0, Optional ByVal minimum As Int32 = 0) As String
             Return BuildControlLine(buttonType, caption, valueText, 0, groupIndex, tag, width, left, top, ScaleWidth(lines), span, minimum, 0)
-        End Function 'BuildCheckedControl
+        End Function 'BuildVariableTextBox
 
         Public Function BuildDataBaseTextBox(ByVal caption As String, ByVal valueText As String, ByVal groupIndex As Int32, Optional ByVal width As Int32 = 0, Optional ByVal left As Int32 = 0, Optional ByVal top As Int32 = 0, Optional ByVal tag As String = "", Optional ByVal size As Int32 = 0, Optional ByVal span As Int32 = 0, Optional ByVal minimum As Int32 = 0) As String
             ' The button type is fixed, and both extra fields are 0.

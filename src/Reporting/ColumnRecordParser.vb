@@ -13,7 +13,7 @@ Namespace Reporting
                     With calculator
                         .Push(160, 200)
                         lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Y variable", "", 0)
-                        lines(2) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "X variables", "", 0, 3, 400)
+                        lines(2) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "X variables", "", 0, 3, 400)
                         lines(7) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Weight variable", "", 0)
                         lines(3) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Method (0 forward, 1 backward, 2 stepwise)", "2", 0, 0, 110)
                         lines(4) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Probability to enter", "0.15", 0, 0, 110)

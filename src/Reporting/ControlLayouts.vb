@@ -30,7 +30,7 @@ Select Case layoutNumber
 		controls(73) = builder.BuildHeadingPanel(StringTable.GetString(605397), 0, 0, 0)
 		' Slots are filled in display order, not index order. For example, slot 30 is built before
 		' slot 11 here. Renumbering a slot does not move a control, and moving a line does.
-		controls(1) = builder.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(606017), StringTable.GetString(574589), 1252, 3, 420, 0, 0, "", 0, 0)
+		controls(1) = builder.BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(606017), StringTable.GetString(574589), 1252, 3, 420, 0, 0, "", 0, 0)
 		controls(2) = builder.BuildCheckBox(StringTable.GetString(603542), 0, 581, 0, "", 0, 0)
 		controls(30) = builder.BuildNumberedButton(FENBEFEN.Enums._ButtonType.List_1, StringTable.GetString(603571), 0, 1711, 614, 250, 0, 0, "", 0, 0, 0)
 		controls(74) = builder.BuildHeadingPanel(StringTable.GetString(603602), 0, 0, 0)
@@ -85,8 +85,8 @@ Select Case layoutNumber
 		builder.Push(80, 420)
 		controls(91) = builder.BuildHeadingPanel(StringTable.GetString(599292), 0, 0, 0)
 		' The two output controls differ only in their label.
-		controls(19) = builder.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(604605), StringTable.GetString(600304), 227, 3, 0, 0, 0, "", 0, 0)
-		controls(20) = builder.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(602114), StringTable.GetString(600304), 227, 3, 0, 0, 0, "", 0, 0)
+		controls(19) = builder.BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(604605), StringTable.GetString(600304), 227, 3, 0, 0, 0, "", 0, 0)
+		controls(20) = builder.BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(602114), StringTable.GetString(600304), 227, 3, 0, 0, 0, "", 0, 0)
 	' Slots 0 to 92. Headings use 73 and up, with the top heading in slot 92 equal to lastIndex.
 	Case 42
 		' Cases 42 and 45 share this version entry.
@@ -194,9 +194,9 @@ Select Case layoutNumber
 
 		builder.Push(121, 420)
 		controls(52) = builder.BuildHeadingPanel(StringTable.GetString(597242), 0, 0, 0)
-		controls(3) = builder.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(607616), StringTable.GetString(574589), 759, 3, 0, 0, 0, "", 0, 0)
-		controls(4) = builder.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(607641), StringTable.GetString(574589), 759, 3, 0, 0, 0, "", 0, 0)
-		controls(5) = builder.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(607666), StringTable.GetString(600304), 240, 3, 0, 0, 0, "", 0, 0)
+		controls(3) = builder.BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(607616), StringTable.GetString(574589), 759, 3, 0, 0, 0, "", 0, 0)
+		controls(4) = builder.BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(607641), StringTable.GetString(574589), 759, 3, 0, 0, 0, "", 0, 0)
+		controls(5) = builder.BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(607666), StringTable.GetString(600304), 240, 3, 0, 0, 0, "", 0, 0)
 		controls(53) = builder.BuildHeadingPanel(StringTable.GetString(7887), 0, 0, 0)
 		controls(1) = builder.BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, StringTable.GetString(607703), StringTable.GetString(352851), 760, 0, 220, 0, 0, "", 0, 0, 0, 0)
 		controls(2) = builder.BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, StringTable.GetString(607736), StringTable.GetString(352848), 760, 0, 220, 0, 0, "", 0, 0, 0, 0)
@@ -226,8 +226,8 @@ Select Case layoutNumber
 		' Output controls come last and use their own Push.
 		builder.Push(85, 420)
 		controls(65) = builder.BuildHeadingPanel(StringTable.GetString(599292), 0, 0, 0)
-		controls(20) = builder.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(608124), StringTable.GetString(600304), 471, 3, 0, 0, 0, "", 0, 0)
-		controls(21) = builder.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(608147), StringTable.GetString(600304), 471, 3, 0, 0, 0, "", 0, 0)
+		controls(20) = builder.BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(608124), StringTable.GetString(600304), 471, 3, 0, 0, 0, "", 0, 0)
+		controls(21) = builder.BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(608147), StringTable.GetString(600304), 471, 3, 0, 0, 0, "", 0, 0)
 	' Slots 0 to 67. The top heading sits in slot 67, equal to lastIndex.
 	Case 45
 		version = StringTable.GetString(574462)
@@ -237,9 +237,9 @@ Select Case layoutNumber
 
 		builder.Push(167, 400)
 		controls(60) = builder.BuildHeadingPanel(StringTable.GetString(608170), 0, 0, 0)
-		controls(1) = builder.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(608217), StringTable.GetString(579421), 636, 3, 0, 0, 0, "", 0, 0)
+		controls(1) = builder.BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(608217), StringTable.GetString(579421), 636, 3, 0, 0, 0, "", 0, 0)
 		controls(61) = builder.BuildHeadingPanel(StringTable.GetString(608250), 0, 0, 0)
-		controls(2) = builder.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(608367), StringTable.GetString(600304), 637, 3, 0, 0, 0, "", 0, 0)
+		controls(2) = builder.BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(608367), StringTable.GetString(600304), 637, 3, 0, 0, 0, "", 0, 0)
 		controls(62) = builder.BuildHeadingPanel(StringTable.GetString(608416), 0, 0, 0)
 		controls(3) = builder.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, StringTable.GetString(608467), StringTable.GetString(575152), 638, 200, 0, 0, "", 0, 0, 0)
 		controls(4) = builder.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, StringTable.GetString(608504), StringTable.GetString(575152), 642, 200, 0, 0, "", 0, 0, 0)
@@ -282,7 +282,7 @@ Select Case layoutNumber
 		controls(121) = builder.BuildHeadingPanel(StringTable.GetString(608988), 0, 0, 0)
 		controls(1) = builder.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, StringTable.GetString(609017), StringTable.GetString(574821), 298, 200, 0, 0, "", 0, 0, 0)
 		controls(122) = builder.BuildHeadingPanel(StringTable.GetString(583677), 0, 0, 0)
-		controls(3) = builder.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(583720), StringTable.GetString(574589), 1179, 3, 400, 0, 0, "", 0, 0)
+		controls(3) = builder.BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(583720), StringTable.GetString(574589), 1179, 3, 400, 0, 0, "", 0, 0)
 		controls(123) = builder.BuildHeadingPanel(StringTable.GetString(604126), 0, 0, 0)
 		controls(4) = builder.BuildNumberedButton(FENBEFEN.Enums._ButtonType.List_1, StringTable.GetString(609054), 0, 29, 300, 200, 0, 0, StringTable.GetString(609091), 0, 0, 0)
 		controls(124) = builder.BuildSubHeadingPanel(StringTable.GetString(609110), 0, 0, 0, 0)
@@ -364,10 +364,10 @@ Select Case layoutNumber
 		builder.Push(207, 370)
 		controls(150) = builder.BuildHeadingPanel(StringTable.GetString(599292), 0, 0, 0)
 		controls(39) = builder.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVarOutput_49, StringTable.GetString(610450), StringTable.GetString(575152), 227, 200, 0, 0, "", 0, 0, 0)
-		controls(40) = builder.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(610483), StringTable.GetString(600304), 227, 3, 0, 0, 0, "", 0, 0)
-		controls(41) = builder.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(610538), StringTable.GetString(600304), 227, 3, 0, 0, 0, "", 0, 0)
-		controls(42) = builder.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(610607), StringTable.GetString(600304), 227, 3, 0, 0, 0, "", 0, 0)
-		controls(43) = builder.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(610668), StringTable.GetString(600304), 227, 3, 0, 0, 0, "", 0, 0)
+		controls(40) = builder.BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(610483), StringTable.GetString(600304), 227, 3, 0, 0, 0, "", 0, 0)
+		controls(41) = builder.BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(610538), StringTable.GetString(600304), 227, 3, 0, 0, 0, "", 0, 0)
+		controls(42) = builder.BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(610607), StringTable.GetString(600304), 227, 3, 0, 0, 0, "", 0, 0)
+		controls(43) = builder.BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(610668), StringTable.GetString(600304), 227, 3, 0, 0, 0, "", 0, 0)
 	' Slots 0 to 18. There are no charts and no level handling, so placement is purely the order
 	' of calls after each Push. Slot 17 is never built.
 	Case 47
@@ -381,7 +381,7 @@ Select Case layoutNumber
 		controls(14) = builder.BuildHeadingPanel(StringTable.GetString(608988), 0, 0, 0)
 		controls(1) = builder.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, StringTable.GetString(609017), StringTable.GetString(574821), 298, 0, 0, 0, "", 0, 0, 0)
 		controls(15) = builder.BuildHeadingPanel(StringTable.GetString(583677), 0, 0, 0)
-		controls(2) = builder.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(583720), StringTable.GetString(574589), 223, 3, 400, 0, 0, "", 0, 0)
+		controls(2) = builder.BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(583720), StringTable.GetString(574589), 223, 3, 400, 0, 0, "", 0, 0)
 		builder.Push(110, 110)
 		controls(16) = builder.BuildHeadingPanel(StringTable.GetString(575971), 0, 0, 0)
 		controls(6) = builder.BuildCheckBox(StringTable.GetString(609485), 1, 226, 0, "", 0, 0)
@@ -404,7 +404,7 @@ Select Case layoutNumber
 
 		builder.Push(165, 110)
 		controls(92) = builder.BuildHeadingPanel(StringTable.GetString(610926), 0, 0, 0)
-		controls(1) = builder.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(597945), StringTable.GetString(579421), 1258, 3, 410, 0, 0, "", 0, 0)
+		controls(1) = builder.BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(597945), StringTable.GetString(579421), 1258, 3, 410, 0, 0, "", 0, 0)
 		controls(2) = builder.BuildNumberedButton(FENBEFEN.Enums._ButtonType.List_1, StringTable.GetString(610957), 0, 33, 306, 160, 0, 0, "", 0, 0, 0)
 		controls(93) = builder.BuildHeadingPanel(StringTable.GetString(610994), 0, 0, 0)
 		controls(5) = builder.BuildCheckBox(StringTable.GetString(611053), 0, 2553, 0, "", 0, 0)
@@ -470,10 +470,10 @@ Select Case layoutNumber
 		controls(15) = builder.BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, StringTable.GetString(611796), StringTable.GetString(20302), 236, 315, 0, 0, 0, "", 0, 0, 0)
 		builder.Push(126, 420)
 		controls(110) = builder.BuildHeadingPanel(StringTable.GetString(599292), 0, 0, 0)
-		controls(35) = builder.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(611849), StringTable.GetString(600304), 227, 3, 0, 0, 0, "", 0, 0)
+		controls(35) = builder.BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(611849), StringTable.GetString(600304), 227, 3, 0, 0, 0, "", 0, 0)
 		' The second output control uses a different number from the first. Every other argument
 		' matches.
-		controls(36) = builder.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(611878), StringTable.GetString(600304), 2554, 3, 0, 0, 0, "", 0, 0)
+		controls(36) = builder.BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(611878), StringTable.GetString(600304), 2554, 3, 0, 0, 0, "", 0, 0)
 	' Slots 0 to 17. The top heading sits in slot 17, and slot 12 is never built.
 	Case 49
 		version = StringTable.GetString(577829)
@@ -483,7 +483,7 @@ Select Case layoutNumber
 
 		builder.Push(134, 200)
 		controls(13) = builder.BuildHeadingPanel(StringTable.GetString(611917), 0, 0, 0)
-		controls(1) = builder.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(611946), StringTable.GetString(579421), 1255, 3, 420, 0, 0, "", 0, 0)
+		controls(1) = builder.BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(611946), StringTable.GetString(579421), 1255, 3, 420, 0, 0, "", 0, 0)
 		controls(14) = builder.BuildHeadingPanel(StringTable.GetString(578256), 0, 0, 0)
 		controls(2) = builder.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, StringTable.GetString(578309), StringTable.GetString(575152), 140, 0, 0, 0, "", 0, 0, 0)
 		controls(15) = builder.BuildHeadingPanel(StringTable.GetString(46966), 0, 0, 0)
@@ -510,7 +510,7 @@ Select Case layoutNumber
 
 		builder.Push(134, 200)
 		controls(42) = builder.BuildHeadingPanel(StringTable.GetString(597242), 0, 0, 0)
-		controls(1) = builder.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(611946), StringTable.GetString(574589), 239, 3, 420, 0, 0, "", 0, 0)
+		controls(1) = builder.BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(611946), StringTable.GetString(574589), 239, 3, 420, 0, 0, "", 0, 0)
 		controls(2) = builder.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, StringTable.GetString(612150), StringTable.GetString(574821), 681, 0, 0, 0, "", 0, 0, 0)
 		controls(43) = builder.BuildHeadingPanel(StringTable.GetString(595118), 0, 0, 0)
 		controls(3) = builder.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, StringTable.GetString(578309), StringTable.GetString(575152), 140, 0, 0, 0, "", 0, 0, 0)

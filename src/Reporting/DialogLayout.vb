@@ -53,12 +53,12 @@ Module DialogLayout
                 ' the same.
                 metrics.Push(distLeft, 220, True)
                 items(81) = metrics.BuildHeadingPanel("Design", 0, 0, 0)
-                items(63) = metrics.BuildCheckedControl(_ButtonType.TextBoxSingleVar_5, "NumRows", "Delta", 5, 0, 0, 0, 0, "", 0, 0)
-                items(126) = metrics.BuildCheckedControl(_ButtonType.TextBoxSingleVar_5, "NumCols", "Delta", 6, 0, 0, 0, 0, "", 0, 0)
+                items(63) = metrics.BuildVariableTextBox(_ButtonType.TextBoxSingleVar_5, "NumRows", "Delta", 5, 0, 0, 0, 0, "", 0, 0)
+                items(126) = metrics.BuildVariableTextBox(_ButtonType.TextBoxSingleVar_5, "NumCols", "Delta", 6, 0, 0, 0, 0, "", 0, 0)
 
                 items(7) = metrics.BuildButton(_ButtonType.Combo_4, "DistLName", "Model", 1728, 1041, controlWidth, 45, distLeft - 10, "", 0, 0, 0)
                 items(8) = metrics.BuildButton(_ButtonType.Combo_4, "DistrName", "Shape", 1729, 1040, controlWidth, 45, distLeft - 10, "", 0, 0, 0)
-                items(121) = metrics.BuildCheckedControl(_ButtonType.TextBoxSingleVar_5, "DF", "Delta", 6, 0, 0, 0, 0, "", 0, 0)
+                items(121) = metrics.BuildVariableTextBox(_ButtonType.TextBoxSingleVar_5, "DF", "Delta", 6, 0, 0, 0, 0, "", 0, 0)
                 items(2) = metrics.BuildHeadingPanel("Yates Mean", 0, 0, 0)
                 items(54) = metrics.BuildButton(_ButtonType.Combo_4, "MeanName", "Mean", 1724, 1021, 60, 0, 0, "", 0, 0, 0)
                 ' Shared by the Means, label and VarLabels lists and combos, so one change resizes

@@ -22,7 +22,7 @@ Namespace Reporting
                     ReDim items(maxIndex)
                     layout.Push(175, 380, True)
                     items(92) = layout.BuildHeadingPanel(StringTable.GetString(143841), 0, 0, 0)
-                    items(1) = layout.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(696280), StringTable.GetString(579421), 2562, 3, 0, 0, 0, "", 0, 0)
+                    items(1) = layout.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(696280), StringTable.GetString(579421), 2562, 3, 0, 0, 0, "", 0, 0)
                     items(7) = layout.BuildPlainControl(_ButtonType.TextBoxSingleVar_5, StringTable.GetString(608504), StringTable.GetString(575152), 2564, 200, 0, 0, "", 0, 0, 0)
                     items(99) = layout.BuildSubHeadingPanel(StringTable.GetString(696321), 0, 0, 0, 0)
                     ' Both lists pass 1763 and width 110; only the label and the 2549 and 2550
@@ -100,11 +100,11 @@ Namespace Reporting
                     items(316) = layout.BuildHeadingPanel(StringTable.GetString(617501), 0, 0, 0)
                     ' The three multi-line variable boxes in this case all pass 330 in the same
                     ' position.
-                    items(204) = layout.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(642091), StringTable.GetString(574589), 222, 2, 330, 0, 0, "", 0, 0)
+                    items(204) = layout.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(642091), StringTable.GetString(574589), 222, 2, 330, 0, 0, "", 0, 0)
                     items(317) = layout.BuildHeadingPanel(StringTable.GetString(646035), 0, 0, 0)
-                    items(205) = layout.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(646094), StringTable.GetString(646165), 1515, 3, 330, 0, 0, "", 0, 0)
+                    items(205) = layout.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(646094), StringTable.GetString(646165), 1515, 3, 330, 0, 0, "", 0, 0)
                     items(318) = layout.BuildHeadingPanel(StringTable.GetString(646264), 0, 0, 0)
-                    items(247) = layout.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(646331), StringTable.GetString(646410), 2154, 3, 330, 0, 0, "", 0, 0)
+                    items(247) = layout.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(646331), StringTable.GetString(646410), 2154, 3, 330, 0, 0, "", 0, 0)
                     items(314) = layout.BuildNumberedButton(_ButtonType.List_1, StringTable.GetString(646517), 0, 1135, 2155, 0, 0, 0, "", 0, 0, 0)
                     items(315) = layout.BuildNumberedButton(_ButtonType.List_1, StringTable.GetString(646566), 0, 1136, 2156, 0, 0, 0, "", 0, 0, 0)
                     items(319) = layout.BuildHeadingPanel(StringTable.GetString(604126), 0, 0, 0)
@@ -373,8 +373,8 @@ Namespace Reporting
                     items(11) = layout.BuildPlainControl(_ButtonType.TextBoxSingleVar_5, StringTable.GetString(632782), StringTable.GetString(574821), 1013, 0, 0, 0, "", 0, 0, 0)
                     items(20) = layout.BuildPlainControl(_ButtonType.TextBoxSingleVar_5, StringTable.GetString(700837), StringTable.GetString(575152), 2688, 0, 0, 0, "", 0, 0, 0)
                     ' Both multi-line boxes here pass 335 and share the hint string 600304.
-                    items(3) = layout.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(700888), StringTable.GetString(600304), 2689, 2, 335, 0, 0, "", 0, 0)
-                    items(2) = layout.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(700951), StringTable.GetString(600304), 2690, 3, 335, 0, 0, "", 0, 0)
+                    items(3) = layout.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(700888), StringTable.GetString(600304), 2689, 2, 335, 0, 0, "", 0, 0)
+                    items(2) = layout.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(700951), StringTable.GetString(600304), 2690, 3, 335, 0, 0, "", 0, 0)
                     items(235) = layout.BuildHeadingPanel(StringTable.GetString(701018), 0, 0, 0)
                     ' SetState(60, 480) precedes this scroll text box, the next one, and the Push
                     ' before the four-row group, with the same pair each time.
@@ -686,7 +686,7 @@ Namespace Reporting
                     layout.SetState(127, 420)
                     ' This multi-line box passes 2 and 0 where the earlier ones in this case pass
                     ' 2 or 3 and 335.
-                    items(9) = layout.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(702746), StringTable.GetString(600304), 2740, 2, 0, 0, 0, "", 0, 0)
+                    items(9) = layout.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(702746), StringTable.GetString(600304), 2740, 2, 0, 0, 0, "", 0, 0)
                     layout.Push(110, 110)
                     items(155) = layout.BuildHeadingPanel(StringTable.GetString(575971), 0, 0, 0)
                     ' Same column order as the report group in case 286: SaveLevel, first column,
@@ -807,8 +807,8 @@ Namespace Reporting
                     ' others pass 0.
                     items(34) = layout.BuildSpacer(-8)
                     items(10) = layout.BuildCheckBox(StringTable.GetString(702886), 1, 2728, 205, "", 0, 0)
-                    items(3) = layout.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(702919), StringTable.GetString(600304), 2729, 3, 410, 0, 0, "", 0, 0)
-                    items(4) = layout.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(577377), StringTable.GetString(600304), 2730, 3, 410, 0, 0, "", 0, 0)
+                    items(3) = layout.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(702919), StringTable.GetString(600304), 2729, 3, 410, 0, 0, "", 0, 0)
+                    items(4) = layout.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(577377), StringTable.GetString(600304), 2730, 3, 410, 0, 0, "", 0, 0)
                     items(5) = layout.BuildPlainControl(_ButtonType.TextBoxSingleVar_5, StringTable.GetString(595204), StringTable.GetString(575152), 2731, 0, 0, 0, "", 0, 0, 0)
                     items(27) = layout.BuildHeadingPanel(StringTable.GetString(582017), 0, 0, 0)
                     items(6) = layout.BuildPlainControl(_ButtonType.TextBoxSingleVarOutput_49, StringTable.GetString(702970), StringTable.GetString(575152), 2732, 0, 0, 0, "", 0, 0, 0)
@@ -883,8 +883,8 @@ Namespace Reporting
                     items(1) = layout.BuildPlainControl(_ButtonType.TextBoxSingleVar_5, StringTable.GetString(702833), StringTable.GetString(575152), 2727, 0, 0, 0, "", 0, 0, 0)
                     items(33) = layout.BuildSpacer(-8)
                     items(10) = layout.BuildCheckBox(StringTable.GetString(702886), 1, 2728, 205, "", 0, 0)
-                    items(3) = layout.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(702919), StringTable.GetString(600304), 2729, 3, 410, 0, 0, "", 0, 0)
-                    items(4) = layout.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(577377), StringTable.GetString(600304), 2730, 3, 410, 0, 0, "", 0, 0)
+                    items(3) = layout.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(702919), StringTable.GetString(600304), 2729, 3, 410, 0, 0, "", 0, 0)
+                    items(4) = layout.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(577377), StringTable.GetString(600304), 2730, 3, 410, 0, 0, "", 0, 0)
                     items(5) = layout.BuildPlainControl(_ButtonType.TextBoxSingleVar_5, StringTable.GetString(595204), StringTable.GetString(575152), 2731, 0, 0, 0, "", 0, 0, 0)
                     items(27) = layout.BuildHeadingPanel(StringTable.GetString(582017), 0, 0, 0)
                     items(6) = layout.BuildPlainControl(_ButtonType.TextBoxSingleVarOutput_49, StringTable.GetString(702970), StringTable.GetString(575152), 2732, 0, 0, 0, "", 0, 0, 0)

@@ -11,11 +11,11 @@ Namespace Reporting
                     ReDim lines(count)
                     With calculator
                         .Push(130, 110)
-                        lines(75) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(75) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(2) = .BuildCheckBox("Row groups", 0, 0, 0, "", 0, 0)
-                        lines(6) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Row group variables", "", 0, 2, 400, 0, 0, "", 0, 0)
+                        lines(6) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Row group variables", "", 0, 2, 400, 0, 0, "", 0, 0)
                         lines(7) = .BuildCheckBox("Column groups", 0, 0, 0, "", 0, 0)
-                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Column group variables", "", 0, 2, 400, 0, 0, "", 0, 0)
+                        lines(1) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Column group variables", "", 0, 2, 400, 0, 0, "", 0, 0)
                         lines(22) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Frequency variable", "", 0, 400, 0, 0, "", 0, 0, 0)
                         lines(129) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Statistics chosen (1 a statistic, 0 not)", "", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                         .Push(130, 110)
@@ -44,7 +44,7 @@ Namespace Reporting
                     ReDim lines(count)
                     With calculator
                         .Push(130, 110)
-                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(1) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(2) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Percentile method (1-5)", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                         lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                     End With

@@ -36,7 +36,7 @@ Module FormLayout
 
                 controls(1) = builder.BuildPlainControl(_ButtonType.TextBoxSingleVar_5, StringTable.GetString(634290), StringTable.GetString(574821), 1379, 0, 0, 0, "", 0, 0, 0)
                 controls(102) = builder.BuildHeadingPanel(StringTable.GetString(634329), 0, 0, 0)
-                controls(81) = builder.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(634370), StringTable.GetString(600304), 1383, 2, 420, 0, 0, "", 0, 0)
+                controls(81) = builder.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(634370), StringTable.GetString(600304), 1383, 2, 420, 0, 0, "", 0, 0)
                 controls(82) = builder.BuildPlainControl(_ButtonType.TextBoxSingleVar_5, StringTable.GetString(581831), StringTable.GetString(575152), 1384, 0, 0, 0, "", 0, 0, 0)
 
                 controls(103) = builder.BuildHeadingPanel(StringTable.GetString(634405), 0, 0, 0)

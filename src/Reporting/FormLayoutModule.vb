@@ -147,8 +147,8 @@ Module FormLayoutModule
                 Buttons(448) = BaseB.BuildSubHeadingPanel(StringTable.GetString(729881), 0, 0, 0, 0)
                 ' The two multi-line variable boxes share one tooltip string and the height YSize
                 ' (135).
-                Buttons(426) = BaseB.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(633745), StringTable.GetString(574589), 1278, 2, 400, 0, YSize, "", 0, 0)
-                Buttons(421) = BaseB.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(633768), StringTable.GetString(574589), 1279, 2, 400, 0, YSize, "", 0, 0)
+                Buttons(426) = BaseB.BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(633745), StringTable.GetString(574589), 1278, 2, 400, 0, YSize, "", 0, 0)
+                Buttons(421) = BaseB.BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(633768), StringTable.GetString(574589), 1279, 2, 400, 0, YSize, "", 0, 0)
                 Buttons(447) = BaseB.BuildSubHeadingPanel(StringTable.GetString(578256), 0, 0, 0, 0)
                 Buttons(442) = BaseB.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, StringTable.GetString(578309), StringTable.GetString(575152), 1491, XSize, 0, YSize, "", 0, 0, 0)
                 Buttons(446) = BaseB.BuildSubHeadingPanel(StringTable.GetString(615512), 0, 0, 0, 0)

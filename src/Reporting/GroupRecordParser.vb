@@ -25,7 +25,7 @@ Namespace Reporting
                     count = 4
                     ReDim lines(count)
                     calculator.Push(130, 110)
-                    lines(1) = calculator.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400)
+                    lines(1) = calculator.BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400)
                     lines(2) = calculator.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group variable", "", 0, 200)
                     lines(3) = calculator.HistogramCommand(FENBEFEN.Enums._HistoPlotSubType.Regular, 4, lines)
                 Case 79

@@ -53,7 +53,7 @@ Namespace Reporting
                         lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Detected variable", "", 0, 240)
                         lines(156) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Detected code", "1", 0, 0)
                         lines(158) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Non-detect code", "0", 0, 0)
-                        lines(4) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Covariates", "", 0, 2, 385)
+                        lines(4) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Covariates", "", 0, 2, 385)
                         lines(5) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Frequency variable", "", 0, 240)
                         lines(160) = .BuildNumberedButton(FENBEFEN.Enums._ButtonType.List_1, "Distribution", 5, 279, 0, 130)
                         lines(8) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Alpha", "0.05", 0, 0)

@@ -60,9 +60,9 @@ Module LayoutBuilder2
                 layout.BeginScan() ' Checkbox #1
                 ' The spacer is stored in slot 8 like any other control.
                 controls(8) = layout.BuildSpacer(3)
-                controls(9) = layout.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649403), StringTable.GetString(630534), 220, 2, 460, 0, 0, "", 0, 0)
+                controls(9) = layout.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649403), StringTable.GetString(630534), 220, 2, 460, 0, 0, "", 0, 0)
                 ' indicatespreadData, output to spread
-                controls(10) = layout.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649428), StringTable.GetString(649461), 219, 2, 460, 0, 0,
+                controls(10) = layout.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649428), StringTable.GetString(649461), 219, 2, 460, 0, 0,
                                                           StringTable.GetString(659421), 0, 0)
                 Dim columnSeparator As String = StringTable.GetString(659444)
                 Dim correlationItems As String
@@ -509,9 +509,9 @@ Module LayoutBuilder2
                 controls(92) = layout.BuildHeadingPanel(StringTable.GetString(661878), 0, 0, 0)
                 ' add labels
                 controls(91) = layout.BuildCheckBox(StringTable.GetString(661921), 0, 699, 0, StringTable.GetString(661964), 0, 0)
-                controls(9) = layout.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(662009), StringTable.GetString(600304), 220, 2, 460, 0, 0, "", 0, 0)
+                controls(9) = layout.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(662009), StringTable.GetString(600304), 220, 2, 460, 0, 0, "", 0, 0)
                 ' indicatespreadData, output to spread
-                controls(10) = layout.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(662048), StringTable.GetString(600304), 219, 2, 460, 0, 0,
+                controls(10) = layout.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(662048), StringTable.GetString(600304), 219, 2, 460, 0, 0,
                                                           StringTable.GetString(659421), 0, 0)
 
                 Dim columnSeparator As String = StringTable.GetString(659444)

@@ -56,15 +56,15 @@ Namespace Reporting
                     widthCalc.Push(c1X, 220, True)
 
                     sSI(81) = widthCalc.BuildHeadingPanel(StringTable.GetString(143841), 0, 0, 0)
-                    sSI(63) = widthCalc.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, StringTable.GetString(598892), StringTable.GetString(574821), 5, 0, 0, 0, 0, "", 0, 0)
+                    sSI(63) = widthCalc.BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, StringTable.GetString(598892), StringTable.GetString(574821), 5, 0, 0, 0, 0, "", 0, 0)
 
-                    sSI(126) = widthCalc.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, StringTable.GetString(620967), StringTable.GetString(574821), 6, 0, 0, 0, 0, "", 0, 0)
+                    sSI(126) = widthCalc.BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, StringTable.GetString(620967), StringTable.GetString(574821), 6, 0, 0, 0, 0, "", 0, 0)
                     ' c1X - 10 = 205 is passed to both combos, so they follow c1X when the column
                     ' moves.
                     sSI(7) = widthCalc.BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, StringTable.GetString(777518), StringTable.GetString(2626), 1728, 1041, cpX, 45, c1X - 10, "", 0, 0, 0)
                     sSI(8) = widthCalc.BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, StringTable.GetString(777561), StringTable.GetString(2606), 1729, 1040, cpX, 45, c1X - 10, "", 0, 0, 0)
 
-                    sSI(121) = widthCalc.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, StringTable.GetString(720141), StringTable.GetString(574821), 6, 0, 0, 0, 0, "", 0, 0)
+                    sSI(121) = widthCalc.BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, StringTable.GetString(720141), StringTable.GetString(574821), 6, 0, 0, 0, 0, "", 0, 0)
 
                     sSI(2) = widthCalc.BuildHeadingPanel(StringTable.GetString(602893), 0, 0, 0)
                     sSI(54) = widthCalc.BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, StringTable.GetString(777604), StringTable.GetString(20296), 1824, 1021, 60, 0, 0, "", 0, 0, 0)

@@ -19,7 +19,7 @@ Namespace Reporting
                     ReDim lines(count)
                     With calculator
                         .Push(130, 110)
-                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(1) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(2) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                         lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                     End With
@@ -28,7 +28,7 @@ Namespace Reporting
                     count = 4
                     ReDim lines(count)
                     calculator.Push(130, 110)
-                    lines(1) = calculator.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400)
+                    lines(1) = calculator.BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400)
                     lines(2) = calculator.BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Lags", "1", 0, 1, 60)
                     lines(3) = calculator.ScatterPlotCommand(FENBEFEN.Enums._PlotSubType.LagPlot, 4, lines)
                 Case 334
@@ -37,7 +37,7 @@ Namespace Reporting
                     ReDim lines(count)
                     With calculator
                         .Push(130, 110)
-                        lines(2) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(2) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(1) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Values (0 numbers, 1 two kinds, 2 kinds)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                         lines(17) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                         lines(18) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Largest n for exact tests", "5000", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)

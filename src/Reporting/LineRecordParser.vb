@@ -11,7 +11,7 @@ Namespace Reporting
                     ReDim lines(count)
                     With calculator
                         .Push(130, 110)
-                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Decision variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(1) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Decision variables", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(21) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Row type variable", "", 0, 400, 0, 0, "", 0, 0, 0)
                         lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Relation variable", "", 0, 400, 0, 0, "", 0, 0, 0)
                         lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Right side variable", "", 0, 400, 0, 0, "", 0, 0, 0)
@@ -27,9 +27,9 @@ Namespace Reporting
                     ReDim lines(count)
                     With calculator
                         .Push(130, 110)
-                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Continuous variables", "", 0, 3, 400, 0, 0, "", 0, 0)
-                        lines(4) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Integer variables", "", 0, 2, 400, 0, 0, "", 0, 0)
-                        lines(11) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Binary variables", "", 0, 2, 400, 0, 0, "", 0, 0)
+                        lines(1) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Continuous variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(4) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Integer variables", "", 0, 2, 400, 0, 0, "", 0, 0)
+                        lines(11) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Binary variables", "", 0, 2, 400, 0, 0, "", 0, 0)
                         lines(21) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Row type variable", "", 0, 400, 0, 0, "", 0, 0, 0)
                         lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Relation variable", "", 0, 400, 0, 0, "", 0, 0, 0)
                         lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Right side variable", "", 0, 400, 0, 0, "", 0, 0, 0)
@@ -45,9 +45,9 @@ Namespace Reporting
                     ReDim lines(count)
                     With calculator
                         .Push(130, 110)
-                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Linear columns", "", 0, 3, 400, 0, 0, "", 0, 0)
-                        lines(4) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Quadratic columns", "", 0, 2, 400, 0, 0, "", 0, 0)
-                        lines(11) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Half-form quadratic columns", "", 0, 2, 400, 0, 0, "", 0, 0)
+                        lines(1) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Linear columns", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(4) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Quadratic columns", "", 0, 2, 400, 0, 0, "", 0, 0)
+                        lines(11) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Half-form quadratic columns", "", 0, 2, 400, 0, 0, "", 0, 0)
                         lines(9) = .BuildCheckBox("Half form", 0, 0, 0, "", 0, 0)
                         lines(15) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Row type variable", "", 0, 400, 0, 0, "", 0, 0, 0)
                         lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Relation variable", "", 0, 400, 0, 0, "", 0, 0, 0)
@@ -66,7 +66,7 @@ Namespace Reporting
                     ReDim lines(count)
                     With calculator
                         .Push(130, 110)
-                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Cost columns", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(1) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Cost columns", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(4) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Total variable", "", 0, 400, 0, 0, "", 0, 0, 0)
                         lines(21) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Row type variable", "", 0, 400, 0, 0, "", 0, 0, 0)
                         lines(22) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Label variable", "", 0, 400, 0, 0, "", 0, 0, 0)
@@ -80,7 +80,7 @@ Namespace Reporting
                     ReDim lines(count)
                     With calculator
                         .Push(130, 110)
-                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Cost columns", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(1) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Cost columns", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(22) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Label variable", "", 0, 400, 0, 0, "", 0, 0, 0)
                         lines(9) = .BuildCheckBox("Maximize", 0, 0, 0, "", 0, 0)
                         lines(14) = .BuildCheckBox("Cost matrix", 1, 0, 0, "", 0, 0)

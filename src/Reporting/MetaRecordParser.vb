@@ -17,7 +17,7 @@ Namespace Reporting
                     ReDim lines(count)
                     With calculator
                         .Push(130, 110)
-                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(1) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Dichotomous variable", "", 0, 400, 0, 0, "", 0, 0, 0)
                         lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                     End With
@@ -41,7 +41,7 @@ Namespace Reporting
                     ReDim lines(count)
                     With calculator
                         .Push(130, 110)
-                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(1) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(2) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                     End With
                 Case 306
@@ -81,8 +81,8 @@ Namespace Reporting
                         lines(14) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Data (0 two variables, 1 paired sets, 2 repeated)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                         lines(16) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "First method", "", 0, 400, 0, 0, "", 0, 0, 0)
                         lines(17) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Second method", "", 0, 400, 0, 0, "", 0, 0, 0)
-                        lines(2) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "First method columns", "", 0, 2, 400, 0, 0, "", 0, 0)
-                        lines(3) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Second method columns", "", 0, 2, 400, 0, 0, "", 0, 0)
+                        lines(2) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "First method columns", "", 0, 2, 400, 0, 0, "", 0, 0)
+                        lines(3) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Second method columns", "", 0, 2, 400, 0, 0, "", 0, 0)
                         lines(18) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Subject variable", "", 0, 400, 0, 0, "", 0, 0, 0)
                         lines(26) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "First method (repeated)", "", 0, 400, 0, 0, "", 0, 0, 0)
                         lines(27) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Second method (repeated)", "", 0, 400, 0, 0, "", 0, 0, 0)
@@ -103,10 +103,10 @@ Namespace Reporting
                         .Push(130, 110)
                         lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Y variable", "", 0, 400, 0, 0, "", 0, 0, 0)
                         lines(1) = .BuildCheckBox("Y replicates in columns", 0, 0, 0, "", 0, 0)
-                        lines(2) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Y replicate columns", "", 0, 2, 400, 0, 0, "", 0, 0)
+                        lines(2) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Y replicate columns", "", 0, 2, 400, 0, 0, "", 0, 0)
                         lines(13) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "X variable", "", 0, 400, 0, 0, "", 0, 0, 0)
                         lines(11) = .BuildCheckBox("X replicates in columns", 0, 0, 0, "", 0, 0)
-                        lines(12) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "X replicate columns", "", 0, 2, 400, 0, 0, "", 0, 0)
+                        lines(12) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "X replicate columns", "", 0, 2, 400, 0, 0, "", 0, 0)
                         lines(20) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group variable", "", 0, 400, 0, 0, "", 0, 0, 0)
                         lines(4) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Y error as (0 SD, 1 variance, 2 ratio)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                         lines(5) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Y error SD", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
@@ -141,7 +141,7 @@ Namespace Reporting
                 .Push(160, 200)
                 lines(1) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Y variable", "", 0)
                 If id = 301 Then lines(12) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group variable", "", 0)
-                If id = 302 Then lines(12) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "X variables", "", 0, 2, 400)
+                If id = 302 Then lines(12) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "X variables", "", 0, 2, 400)
                 lines(2) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Shift (added before transforming)", "0", 0, 0, 110)
                 lines(3) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Lowest lambda", "-2", 0, 0, 110)
                 lines(4) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Highest lambda", "2", 0, 0, 110)

@@ -31,7 +31,7 @@ Namespace Reporting
                     ReDim lines(count)
                     With calculator
                         .Push(160, 200)
-                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400)
+                        lines(1) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400)
                         lines(3) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Proportion covered", "0.9", 0, 0, 110)
                         lines(4) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Confidence", "0.95", 0, 0, 110)
                         lines(8) = .BuildButton(FENBEFEN.Enums._ButtonType.Combo_4, "Decimals", "4", 0, 0, 110)

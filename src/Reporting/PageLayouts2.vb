@@ -49,8 +49,8 @@ Friend Module PageLayouts2
                 ' First variable group: two multi-line boxes and two lists. The same four controls
                 ' are built again under the next heading into slots 70 to 73. There the boxes take
                 ' 814/813 instead of 812/811, while the lists keep 1376/1377.
-                SD(3) = PD.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649403), StringTable.GetString(630534), 812, 3, 460, 0, 0, "", 0, 0)
-                SD(98) = PD.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649428), StringTable.GetString(649461), 811, 3, 460, 0, 0, StringTable.GetString(653673), 0, 0)
+                SD(3) = PD.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649403), StringTable.GetString(630534), 812, 3, 460, 0, 0, "", 0, 0)
+                SD(98) = PD.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649428), StringTable.GetString(649461), 811, 3, 460, 0, 0, StringTable.GetString(653673), 0, 0)
                 VarPart = StringTable.GetString(653696)
                 ' One GetString(5586) item, one VarPart, one GetString(560517) item, then eleven
                 ' more VarPart: twelve copies of VarPart in all. Adding or removing a copy changes
@@ -63,8 +63,8 @@ Friend Module PageLayouts2
                 SD(204) = PD.BuildNumberedButton(_ButtonType.List_1, StringTable.GetString(649628), 0, 1376, 214, 250, ListLeft, ListWidth, VarList, 0, 0, 0)
                 SD(203) = PD.BuildNumberedButton(_ButtonType.List_1, StringTable.GetString(649691), 0, 1377, 213, 160, ListLeft, ListWidth, "", 0, 0, 0)
                 SD(83) = PD.BuildHeadingPanel(StringTable.GetString(767245), 0, 0, 0)
-                SD(70) = PD.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649403), StringTable.GetString(630534), 814, 3, 460, 0, 0, "", 0, 0)
-                SD(71) = PD.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649428), StringTable.GetString(649461), 813, 3, 460, 0, 0, StringTable.GetString(767328), 0, 0)
+                SD(70) = PD.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649403), StringTable.GetString(630534), 814, 3, 460, 0, 0, "", 0, 0)
+                SD(71) = PD.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649428), StringTable.GetString(649461), 813, 3, 460, 0, 0, StringTable.GetString(767328), 0, 0)
                 VarPart = StringTable.GetString(767347)
                 VarList = StringTable.GetString(5586) & VarPart & StringTable.GetString(560517) & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart
                 ' Set again to the same 143 and 168 for the second group's lists, so each group
@@ -294,8 +294,8 @@ Friend Module PageLayouts2
                 SD(4) = PD.BuildPlainControl(_ButtonType.TextBoxSingleVar_5, StringTable.GetString(633837), StringTable.GetString(575152), 1491, 0, 0, 0, "", 0, 0, 0)
                 SD(82) = PD.BuildHeadingPanel(StringTable.GetString(767980), 0, 0, 0)
                 ' 420 in this page where page 389 passes 460 for the same boxes.
-                SD(3) = PD.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649403), StringTable.GetString(630534), 808, 3, 420, 0, 0, "", 0, 0)
-                SD(98) = PD.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649428), StringTable.GetString(649461), 807, 3, 420, 0, 0, StringTable.GetString(653673), 0, 0)
+                SD(3) = PD.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649403), StringTable.GetString(630534), 808, 3, 420, 0, 0, "", 0, 0)
+                SD(98) = PD.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649428), StringTable.GetString(649461), 807, 3, 420, 0, 0, StringTable.GetString(653673), 0, 0)
                 VarPart = StringTable.GetString(653696)
                 VarList = StringTable.GetString(5586) & VarPart & StringTable.GetString(560517) & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart
                 ListLeft = 143
@@ -310,8 +310,8 @@ Friend Module PageLayouts2
                 SD(62) = PD.BuildButton(_ButtonType.Combo_4, StringTable.GetString(768134), StringTable.GetString(28070), 1701, 618, 120, 365, 100, "", 0, 0, 0)
                 PD.BeginScan()
                 SD(83) = PD.BuildHeadingPanel(StringTable.GetString(767245), 0, 0, 0)
-                SD(70) = PD.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649403), StringTable.GetString(630534), 810, 3, 420, 0, 0, "", 0, 0)
-                SD(71) = PD.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649428), StringTable.GetString(649461), 809, 3, 420, 0, 0, StringTable.GetString(767328), 0, 0)
+                SD(70) = PD.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649403), StringTable.GetString(630534), 810, 3, 420, 0, 0, "", 0, 0)
+                SD(71) = PD.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649428), StringTable.GetString(649461), 809, 3, 420, 0, 0, StringTable.GetString(767328), 0, 0)
                 VarPart = StringTable.GetString(767347)
                 VarList = StringTable.GetString(5586) & VarPart & StringTable.GetString(560517) & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart
                 ListLeft = 143
@@ -483,9 +483,9 @@ Friend Module PageLayouts2
                 PD.Push(155, 390)
                 SD(242) = PD.BuildHeadingPanel(StringTable.GetString(143841), 0, 0, 0)
                 SD(1) = PD.BuildPlainControl(_ButtonType.TextBoxSingleVar_5, StringTable.GetString(768273), StringTable.GetString(574821), 619, 200, 0, 0, "", 0, 0, 0)
-                SD(2) = PD.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(768312), StringTable.GetString(574589), 620, 3, 0, 0, 0, "", 0, 0)
-                SD(3) = PD.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(768353), StringTable.GetString(574589), 621, 3, 0, 0, 0, "", 0, 0)
-                SD(4) = PD.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(768396), StringTable.GetString(574589), 622, 3, 0, 0, 0, "", 0, 0)
+                SD(2) = PD.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(768312), StringTable.GetString(574589), 620, 3, 0, 0, 0, "", 0, 0)
+                SD(3) = PD.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(768353), StringTable.GetString(574589), 621, 3, 0, 0, 0, "", 0, 0)
+                SD(4) = PD.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(768396), StringTable.GetString(574589), 622, 3, 0, 0, 0, "", 0, 0)
                 SD(5) = PD.BuildCheckBox(StringTable.GetString(617884), 0, 218, 0, "", 0, 0)
                 PD.Push(180, 100)
                 SD(248) = PD.BuildHeadingPanel(StringTable.GetString(575971), 0, 0, 0)
@@ -551,8 +551,8 @@ Friend Module PageLayouts2
                 SD(202) = PD.BuildHeadingPanel(StringTable.GetString(143841), 0, 0, 0)
                 SD(1) = PD.BuildPlainControl(_ButtonType.TextBoxSingleVar_5, StringTable.GetString(653625), StringTable.GetString(574821), 1487, 0, 0, 0, "", 0, 0, 0)
                 SD(2) = PD.BuildPlainControl(_ButtonType.TextBoxSingleVar_5, StringTable.GetString(653650), StringTable.GetString(575152), 1489, 0, 0, 0, "", 0, 0, 0)
-                SD(3) = PD.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649403), StringTable.GetString(630534), 220, 3, 460, 0, 0, "", 0, 0)
-                SD(98) = PD.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649428), StringTable.GetString(649461), 219, 3, 460, 0, 0, StringTable.GetString(653673), 0, 0)
+                SD(3) = PD.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649403), StringTable.GetString(630534), 220, 3, 460, 0, 0, "", 0, 0)
+                SD(98) = PD.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649428), StringTable.GetString(649461), 219, 3, 460, 0, 0, StringTable.GetString(653673), 0, 0)
                 VarPart = StringTable.GetString(653696)
                 VarList = StringTable.GetString(5586) & VarPart & StringTable.GetString(560517) & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart
                 ListLeft = 143
@@ -724,8 +724,8 @@ Friend Module PageLayouts2
                 SD(202) = PD.BuildHeadingPanel(StringTable.GetString(143841), 0, 0, 0)
                 SD(1) = PD.BuildPlainControl(_ButtonType.TextBoxSingleVar_5, StringTable.GetString(653625), StringTable.GetString(574821), 1487, 0, 0, 0, "", 0, 0, 0)
                 SD(2) = PD.BuildPlainControl(_ButtonType.TextBoxSingleVar_5, StringTable.GetString(653650), StringTable.GetString(575152), 1489, 0, 0, 0, "", 0, 0, 0)
-                SD(3) = PD.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649403), StringTable.GetString(630534), 220, 3, 460, 0, 0, "", 0, 0)
-                SD(98) = PD.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649428), StringTable.GetString(649461), 219, 3, 460, 0, 0, StringTable.GetString(653673), 0, 0)
+                SD(3) = PD.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649403), StringTable.GetString(630534), 220, 3, 460, 0, 0, "", 0, 0)
+                SD(98) = PD.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649428), StringTable.GetString(649461), 219, 3, 460, 0, 0, StringTable.GetString(653673), 0, 0)
                 VarPart = StringTable.GetString(653696)
                 VarList = StringTable.GetString(5586) & VarPart & StringTable.GetString(560517) & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart
                 ListLeft = 143
@@ -896,7 +896,7 @@ Friend Module PageLayouts2
                 PD.Push(65, 460, False)
                 SD(6) = PD.BuildHeadingPanel(StringTable.GetString(143841), 0, 0, 0)
                 SD(204) = PD.BuildPlainControl(_ButtonType.TextBoxSingleVar_5, StringTable.GetString(36975), StringTable.GetString(574821), 615, 200, 0, 0, "", 0, 0, 0)
-                SD(205) = PD.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(769151), StringTable.GetString(574589), 616, 3, 0, 0, 0, "", 0, 0)
+                SD(205) = PD.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(769151), StringTable.GetString(574589), 616, 3, 0, 0, 0, "", 0, 0)
                 PD.Push(224, 300, -2)
                 SD(347) = PD.BuildHeadingPanel(StringTable.GetString(650078), 0, 0, 0)
                 ComboWidth = 90
@@ -1085,8 +1085,8 @@ Friend Module PageLayouts2
                 PD.BeginScan()
                 SD(8) = PD.BuildSpacer(3)
                 ' This page passes 2 where the other pages pass 3 for the same two boxes.
-                SD(9) = PD.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649403), StringTable.GetString(630534), 363, 2, 460, 0, 0, "", 0, 0)
-                SD(10) = PD.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649428), StringTable.GetString(649461), 219, 2, 460, 0, 0, StringTable.GetString(659421), 0, 0)
+                SD(9) = PD.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649403), StringTable.GetString(630534), 363, 2, 460, 0, 0, "", 0, 0)
+                SD(10) = PD.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(649428), StringTable.GetString(649461), 219, 2, 460, 0, 0, StringTable.GetString(659421), 0, 0)
                 VarPart = StringTable.GetString(659444)
                 VarList = StringTable.GetString(5586) & VarPart & StringTable.GetString(560517) & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart & VarPart
                 ListWidth = 168

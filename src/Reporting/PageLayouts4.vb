@@ -30,7 +30,7 @@ Namespace Reporting
                With pobjOpt
                   .Push(145, 110)
                   saInpArr(102) = .BuildHeadingPanel(StringTable.GetString(574509), 0, 0, 0)
-                  saInpArr(85) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(574546), StringTable.GetString(574589), 77, 3, 400, 0, 0, "", 0, 0)
+                  saInpArr(85) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(574546), StringTable.GetString(574589), 77, 3, 400, 0, 0, "", 0, 0)
                   ' The trailing True matches the Push marked 'Vert Off' further down. The -2
                   ' appears in no other Push call in this module.
                   .Push(110, 110, -2, True)
@@ -153,7 +153,7 @@ Namespace Reporting
                With pobjOpt
                   .Push(130, 110)
                   saInpArr(82) = .BuildHeadingPanel(StringTable.GetString(610926), 0, 0, 0)
-                  saInpArr(1) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(612980), StringTable.GetString(579421), 624, 3, 420, 0, 0, "", 0, 0)
+                  saInpArr(1) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(612980), StringTable.GetString(579421), 624, 3, 420, 0, 0, "", 0, 0)
                   saInpArr(2) = .BuildNumberedButton(_ButtonType.List_1, StringTable.GetString(613013), 0, 174, 623, 155, 0, 0, "", 0, 0, 0)
                   saInpArr(83) = .BuildHeadingPanel(StringTable.GetString(46966), 0, 0, 0)
                   saInpArr(3) = .BuildNumberedButton(_ButtonType.List_1, StringTable.GetString(613046), 0, 175, 625, 0, 0, 0, StringTable.GetString(613075), 0, 0, 0)
@@ -196,7 +196,7 @@ Namespace Reporting
                   saInpArr(16) = .BuildNumberedButton(_ButtonType.List_1, StringTable.GetString(608959), 1, 27, 635, 0, 0, 0, "", 0, 0, 0)
                   .Push(130, 370)
                   saInpArr(108) = .BuildHeadingPanel(StringTable.GetString(599292), 0, 0, 0)
-                  saInpArr(23) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(613685), StringTable.GetString(600304), 634, 3, 0, 0, 0, "", 0, 0)
+                  saInpArr(23) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(613685), StringTable.GetString(600304), 634, 3, 0, 0, 0, "", 0, 0)
                End With
 
             '------------------------------------------------------------------
@@ -211,7 +211,7 @@ Namespace Reporting
                With pobjOpt
                   .Push(173, 110)
                   saInpArr(94) = .BuildHeadingPanel(StringTable.GetString(610926), 0, 0, 0)
-                  saInpArr(1) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(597945), StringTable.GetString(579421), 2279, 3, 400, 0, 0, "", 0, 0)
+                  saInpArr(1) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(597945), StringTable.GetString(579421), 2279, 3, 400, 0, 0, "", 0, 0)
                   saInpArr(2) = .BuildNumberedButton(_ButtonType.List_1, StringTable.GetString(610957), 0, 33, 306, 160, 0, 0, "", 0, 0, 0)
                   saInpArr(95) = .BuildHeadingPanel(StringTable.GetString(610994), 0, 0, 0)
                   saInpArr(5) = .BuildCheckBox(StringTable.GetString(611053), 0, 2553, 0, "", 0, 0)
@@ -280,8 +280,8 @@ Namespace Reporting
                   saInpArr(15) = .BuildButton(_ButtonType.Combo_4, StringTable.GetString(611796), StringTable.GetString(20302), 236, 315, 0, 0, 0, "", 0, 0, 0)
                   .Push(207, 370)
                   saInpArr(115) = .BuildHeadingPanel(StringTable.GetString(599292), 0, 0, 0)
-                  saInpArr(35) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(611849), StringTable.GetString(600304), 227, 3, 0, 0, 0, "", 0, 0)
-                  saInpArr(36) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(614081), StringTable.GetString(600304), 471, 3, 0, 0, 0, "", 0, 0)
+                  saInpArr(35) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(611849), StringTable.GetString(600304), 227, 3, 0, 0, 0, "", 0, 0)
+                  saInpArr(36) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(614081), StringTable.GetString(600304), 471, 3, 0, 0, 0, "", 0, 0)
                End With
 
             '------------------------------------------------------------------
@@ -299,7 +299,7 @@ Namespace Reporting
                   saInpArr(104) = .BuildHeadingPanel(StringTable.GetString(583595), 0, 0, 0)
                   saInpArr(1) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, StringTable.GetString(583632), StringTable.GetString(574821), 1171, 0, 0, 0, "", 0, 0, 0)
                   saInpArr(106) = .BuildHeadingPanel(StringTable.GetString(583677), 0, 0, 0)
-                  saInpArr(3) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(583720), StringTable.GetString(579421), 223, 4, 400, 0, 0, "", 0, 0)
+                  saInpArr(3) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(583720), StringTable.GetString(579421), 223, 4, 400, 0, 0, "", 0, 0)
                   saInpArr(105) = .BuildHeadingPanel(StringTable.GetString(614148), 0, 0, 0)
                   saInpArr(2) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, StringTable.GetString(614179), StringTable.GetString(575152), 224, 0, 0, 0, "", 0, 0, 0)
                   saInpArr(107) = .BuildHeadingPanel(StringTable.GetString(601473), 0, 0, 0)
@@ -340,8 +340,8 @@ Namespace Reporting
                With pobjOpt
                   .Push(155, 420)
                   saInpArr(11) = .BuildHeadingPanel(StringTable.GetString(597242), 0, 0, 0)
-                  saInpArr(1) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(614416), StringTable.GetString(579421), 1173, 3, 0, 0, 0, "", 0, 0)
-                  saInpArr(2) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(607666), StringTable.GetString(600304), 240, 3, 0, 0, 0, "", 0, 0)
+                  saInpArr(1) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(614416), StringTable.GetString(579421), 1173, 3, 0, 0, 0, "", 0, 0)
+                  saInpArr(2) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(607666), StringTable.GetString(600304), 240, 3, 0, 0, 0, "", 0, 0)
                   saInpArr(12) = .BuildHeadingPanel(StringTable.GetString(46966), 0, 0, 0)
                   saInpArr(3) = .BuildNumberedButton(_ButtonType.List_1, StringTable.GetString(614461), 0, 44, 242, 200, 0, 0, "", 0, 0, 0)
                   saInpArr(4) = .BuildNumberedButton(_ButtonType.List_1, StringTable.GetString(614496), 0, 45, 241, 110, 0, 0, "", 0, 0, 0)
@@ -353,8 +353,8 @@ Namespace Reporting
                   saInpArr(7) = .BuildNumberedButton(_ButtonType.List_1, StringTable.GetString(580454), 0, 5, 278, 0, 0, 0, "", 0, 0, 0)
                   .Push(157, 410)
                   saInpArr(15) = .BuildHeadingPanel(StringTable.GetString(599292), 0, 0, 0)
-                  saInpArr(9) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(614576), StringTable.GetString(600304), 471, 3, 0, 0, 0, "", 0, 0)
-                  saInpArr(10) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(614619), StringTable.GetString(600304), 471, 3, 0, 0, 0, "", 0, 0)
+                  saInpArr(9) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(614576), StringTable.GetString(600304), 471, 3, 0, 0, 0, "", 0, 0)
+                  saInpArr(10) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(614619), StringTable.GetString(600304), 471, 3, 0, 0, 0, "", 0, 0)
                End With
 
             '------------------------------------------------------------------
@@ -389,14 +389,14 @@ Namespace Reporting
                   saInpArr(37) = .BuildLabel(StringTable.GetString(614982), 0, 0, 0, 0)
                   saInpArr(28) = .BuildHeadingPanel(StringTable.GetString(615138), 0, 0, 0)
                   saInpArr(30) = .BuildSubHeadingPanel(StringTable.GetString(615167), 0, 0, 0, 0)
-                  saInpArr(10) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(615262), StringTable.GetString(574589), 2337, 2, 400, 0, 0, "", 0, 0)
+                  saInpArr(10) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(615262), StringTable.GetString(574589), 2337, 2, 400, 0, 0, "", 0, 0)
                   saInpArr(17) = .BuildButton(_ButtonType.Combo_4, StringTable.GetString(615303), StringTable.GetString(28070), 1542, 2338, 0, 0, 0, "", 0, 0, 0)
                   saInpArr(38) = .BuildSpacer(10)
                   saInpArr(39) = .BuildLabel(StringTable.GetString(615336), 0, 0, 0, 0)
                   saInpArr(31) = .BuildSubHeadingPanel(StringTable.GetString(578256), 0, 0, 0, 0)
                   saInpArr(11) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, StringTable.GetString(578309), StringTable.GetString(575152), 1491, 200, 0, 0, "", 0, 0, 0)
                   saInpArr(35) = .BuildSubHeadingPanel(StringTable.GetString(615512), 0, 0, 0, 0)
-                  saInpArr(8) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(615543), StringTable.GetString(600304), 2339, 2, 400, 0, 0, "", 0, 0)
+                  saInpArr(8) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(615543), StringTable.GetString(600304), 2339, 2, 400, 0, 0, "", 0, 0)
 
                   ' For 418 to 420 this block fills slots 3, 18 and 44 to 48, and code 420 also
                   ' fills 49 and 50. Each code assigns each slot exactly once. A slot added to one
@@ -487,10 +487,10 @@ Namespace Reporting
                With pobjOpt
                   .Push(176, 390)
                   saInpArr(34) = .BuildHeadingPanel(StringTable.GetString(617501), 0, 0, 0)
-                  saInpArr(1) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(617540), StringTable.GetString(574589), 1194, 4, 0, 0, 0, "", 0, 0)
+                  saInpArr(1) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(617540), StringTable.GetString(574589), 1194, 4, 0, 0, 0, "", 0, 0)
                   saInpArr(36) = .BuildHeadingPanel(StringTable.GetString(583677), 0, 0, 0)
-                  saInpArr(2) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(583720), StringTable.GetString(579421), 223, 4, 0, 0, 0, "", 0, 0)
-                  saInpArr(3) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(617591), StringTable.GetString(600304), 238, 4, 0, 0, 0, "", 0, 0)
+                  saInpArr(2) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(583720), StringTable.GetString(579421), 223, 4, 0, 0, 0, "", 0, 0)
+                  saInpArr(3) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(617591), StringTable.GetString(600304), 238, 4, 0, 0, 0, "", 0, 0)
                   saInpArr(37) = .BuildHeadingPanel(StringTable.GetString(601473), 0, 0, 0)
                   saInpArr(4) = .BuildButton(_ButtonType.Combo_4, StringTable.GetString(617630), StringTable.GetString(20311), 69, 269, 110, 0, 0, "", 0, 0, 0)
                   .Push(110, 110)

@@ -16,7 +16,7 @@ Namespace Reporting
                         lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Subject", "", 0, 200, 0, 0, "", 0, 0, 0)
                         lines(3) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Time (repeated factor)", "", 0, 200, 0, 0, "", 0, 0, 0)
                         lines(4) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group factor", "", 0, 200, 0, 0, "", 0, 0, 0)
-                        lines(5) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Covariates", "", 0, 2, 400, 0, 0, "", 0, 0)
+                        lines(5) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Covariates", "", 0, 2, 400, 0, 0, "", 0, 0)
                         lines(11) = .BuildSubHeadingPanel("Repeated pattern: 1 diagonal, 2 compound symmetry, 3 autoregressive, 4 unstructured", 0, 0, 0, 0)
                         lines(6) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Repeated pattern", "2", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                         lines(7) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Method (0 ML, 1 REML)", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)

@@ -22,7 +22,7 @@ Module PlotLayouts
             If summaries Then
                 lines(1) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Values", "", 0, 200)
             Else
-                lines(1) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400)
+                lines(1) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400)
             End If
             lines(2) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Group variable", "", 0, 200)
             If twoFactors Then lines(3) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Subgroup variable", "", 0, 200)
@@ -47,7 +47,7 @@ Module PlotLayouts
         ReDim lines(count)
         With calculator
             .Push(130, 110)
-            lines(1) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400)
+            lines(1) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400)
             lines(2) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, groupCaption, "", 0, 200)
             lines(6) = .BuildButtonCommand(chartButton, 7, lines, subType)
         End With
@@ -79,7 +79,7 @@ Module PlotLayouts
         ReDim lines(count)
         With calculator
             .Push(130, 110)
-            lines(1) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400)
+            lines(1) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400)
             lines(2) = .ProbabilityPlotCommand(_ProbPlotSubType.FromProcedure, 3, lines)
         End With
     End Sub
@@ -101,7 +101,7 @@ Module PlotLayouts
         ReDim lines(count)
         With calculator
             .Push(130, 110)
-            lines(1) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Angle variables", "", 0, 3, 400)
+            lines(1) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, "Angle variables", "", 0, 3, 400)
             lines(2) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Group variable", "", 0, 200)
             lines(3) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Frequency variable", "", 0, 200)
             lines(4) = .BuildSizedButton(_ButtonType.TextBox_3, "Unit (0 degrees, 1 radians, 4 hours, 5 days of the week, 6 months)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)

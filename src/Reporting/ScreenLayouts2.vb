@@ -405,7 +405,7 @@ lastIndex = 92
 ReDim items(lastIndex)
 builder.Push(155, 110)
 items(73) = builder.BuildHeadingPanel(StringTable.GetString(605397), 0, 0, 0)
-items(1) = builder.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(606017), StringTable.GetString(574589), 824, 3, 420, 0, 0, "", 0, 0)
+items(1) = builder.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(606017), StringTable.GetString(574589), 824, 3, 420, 0, 0, "", 0, 0)
 items(2) = builder.BuildCheckBox(StringTable.GetString(603542), 0, 581, 0, "", 0, 0)
 items(30) = builder.BuildNumberedButton(_ButtonType.List_1, StringTable.GetString(603571), 0, 1711, 614, 250, 0, 0, "", 0, 0, 0)
 items(74) = builder.BuildHeadingPanel(StringTable.GetString(603602), 0, 0, 0)
@@ -437,8 +437,8 @@ items(32) = builder.BuildNumberedButton(_ButtonType.List_1, StringTable.GetStrin
 ' with 200. They also fill that section with multi-line output boxes instead of single ones.
 builder.Push(80, 420)
 items(91) = builder.BuildHeadingPanel(StringTable.GetString(599292), 0, 0, 0)
-items(19) = builder.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(604605), StringTable.GetString(600304), 227, 3, 0, 0, 0, "", 0, 0)
-items(20) = builder.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(602114), StringTable.GetString(600304), 227, 3, 0, 0, 0, "", 0, 0)
+items(19) = builder.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(604605), StringTable.GetString(600304), 227, 3, 0, 0, 0, "", 0, 0)
+items(20) = builder.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(602114), StringTable.GetString(600304), 227, 3, 0, 0, 0, "", 0, 0)
 
             ' Case 40 matches case 39 with these differences: items(1) passes 1252 instead of 824,
             ' items(4) and items(9) are added, and items(7), items(8) and the sub-heading in
@@ -449,7 +449,7 @@ lastIndex = 92
 ReDim items(lastIndex)
 builder.Push(155, 110)
 items(73) = builder.BuildHeadingPanel(StringTable.GetString(605397), 0, 0, 0)
-items(1) = builder.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(606017), StringTable.GetString(574589), 1252, 3, 420, 0, 0, "", 0, 0)
+items(1) = builder.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable.GetString(606017), StringTable.GetString(574589), 1252, 3, 420, 0, 0, "", 0, 0)
 items(2) = builder.BuildCheckBox(StringTable.GetString(603542), 0, 581, 0, "", 0, 0)
 items(30) = builder.BuildNumberedButton(_ButtonType.List_1, StringTable.GetString(603571), 0, 1711, 614, 250, 0, 0, "", 0, 0, 0)
 items(74) = builder.BuildHeadingPanel(StringTable.GetString(603602), 0, 0, 0)
@@ -481,8 +481,8 @@ items(31) = builder.BuildHeadingPanel(StringTable.GetString(605030), 0, 0, 0)
 items(32) = builder.BuildNumberedButton(_ButtonType.List_1, StringTable.GetString(604564), 1, 1712, 823, 170, 0, 0, "", 0, 0, 0)
 builder.Push(80, 420)
 items(91) = builder.BuildHeadingPanel(StringTable.GetString(599292), 0, 0, 0)
-items(19) = builder.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(604605), StringTable.GetString(600304), 227, 3, 0, 0, 0, "", 0, 0)
-items(20) = builder.BuildCheckedControl(_ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(602114), StringTable.GetString(600304), 227, 3, 0, 0, 0, "", 0, 0)
+items(19) = builder.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(604605), StringTable.GetString(600304), 227, 3, 0, 0, 0, "", 0, 0)
+items(20) = builder.BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLineOutput_99, StringTable.GetString(602114), StringTable.GetString(600304), 227, 3, 0, 0, 0, "", 0, 0)
         End Select
 
     End Sub

@@ -13,7 +13,7 @@ Namespace Reporting
                     ReDim lines(count)
                     With calculator
                         .Push(130, 110)
-                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(1) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(2) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Alternative (0 both, 1 lowest, 2 highest)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                         lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Steps", "3", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                         lines(4) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Alpha", "0.05", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
@@ -55,7 +55,7 @@ Namespace Reporting
                     ReDim lines(count)
                     With calculator
                         .Push(130, 110)
-                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(1) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Frequency variable", "", 0, 400, 0, 0, "", 0, 0, 0)
                     End With
                     StyleRecordParser.BuildStemLeafOptions(lines, calculator)
@@ -76,7 +76,7 @@ Namespace Reporting
             With calculator
                 .Push(130, 110)
                 If sampling = MarginTTests.Design.OneSample Then
-                    lines(63) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                    lines(63) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
                     lines(149) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Reference mean", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                 Else
                     lines(123) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "First variable", "", 0, 400, 0, 0, "", 0, 0, 0)
@@ -84,7 +84,7 @@ Namespace Reporting
                 End If
                 If sampling = MarginTTests.Design.TwoSample Then
                     lines(122) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Input (0 response and group, 1 two columns)", "1", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
-                    lines(63) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Responses", "", 0, 3, 400, 0, 0, "", 0, 0)
+                    lines(63) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Responses", "", 0, 3, 400, 0, 0, "", 0, 0)
                     lines(126) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group variable", "", 0, 400, 0, 0, "", 0, 0, 0)
                 End If
                 If test = MarginTTests.Hypothesis.Equivalence Then
@@ -112,8 +112,8 @@ Namespace Reporting
             ReDim lines(count)
             With calculator
                 .Push(130, 110)
-                lines(63) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Response variables", "", 0, 3, 400, 0, 0, "", 0, 0)
-                lines(126) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Group variables", "", 0, 2, 400, 0, 0, "", 0, 0)
+                lines(63) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Response variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                lines(126) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Group variables", "", 0, 2, 400, 0, 0, "", 0, 0)
                 lines(122) = .BuildCheckBox("Two columns instead", 0, 0, 0, "", 0, 0)
                 lines(123) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "First column", "", 0, 400, 0, 0, "", 0, 0, 0)
                 lines(124) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Second column", "", 0, 400, 0, 0, "", 0, 0, 0)

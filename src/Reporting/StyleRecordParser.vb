@@ -48,7 +48,7 @@ Namespace Reporting
                     ReDim lines(count)
                     With calculator
                         .Push(130, 110)
-                        lines(208) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(208) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Label variable", "", 0, 400, 0, 0, "", 0, 0, 0)
                     End With
                     BuildChartOptions(lines, calculator)
@@ -80,7 +80,7 @@ Namespace Reporting
             With calculator
                 .Push(130, 110)
                 lines(207) = .BuildCheckBox("Subgroups across columns", 1, 0, 0, "", 0, 0)
-                lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Subgroup columns", "", 0, 3, 400, 0, 0, "", 0, 0)
+                lines(1) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Subgroup columns", "", 0, 3, 400, 0, 0, "", 0, 0)
                 lines(208) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Response variable", "", 0, 400, 0, 0, "", 0, 0, 0)
                 lines(209) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Subgroup variable", "", 0, 400, 0, 0, "", 0, 0, 0)
                 lines(225) = .BuildCheckBox("Fixed subgroup size", 0, 0, 0, "", 0, 0)

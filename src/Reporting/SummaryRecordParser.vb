@@ -54,7 +54,7 @@ Namespace Reporting
                     With calculator
                         .Push(150, 110)
                         lines(160) = .BuildHeadingPanel("Variables", 0, 0, 0)
-                        lines(1) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Y", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(1) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, "Y", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(2) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "X", "", 0, 200, 0, 0, "", 0, 0, 0)
                         lines(3) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Frequency", "", 0, 200, 0, 0, "", 0, 0, 0)
                         lines(4) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Weight", "", 0, 200, 0, 0, "", 0, 0, 0)
@@ -144,7 +144,7 @@ Namespace Reporting
                     ReDim lines(count)
                     With calculator
                         .Push(130, 110)
-                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(1) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(2) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group variable", "", 0, 400, 0, 0, "", 0, 0, 0)
                         lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                     End With
@@ -154,7 +154,7 @@ Namespace Reporting
                     ReDim lines(count)
                     With calculator
                         .Push(130, 110)
-                        lines(1) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(1) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Variables", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(2) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "H0 means", "", 0, 0, 400, 0, 0, "", 0, 0, 0, 0)
                         lines(3) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Decimals", "4", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                     End With
@@ -168,8 +168,8 @@ Namespace Reporting
                         .Push(150, 300)
                         lines(6) = .BuildHeadingPanel("Variables", 0, 0, 0)
                         lines(204) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Y", "", 0, 200, 0, 0, "", 0, 0, 0)
-                        lines(205) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Numeric X", "", 0, 3, 0, 0, 0, "", 0, 0)
-                        lines(247) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Categorical X", "", 0, 3, 0, 0, 0, "", 0, 0)
+                        lines(205) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, "Numeric X", "", 0, 3, 0, 0, 0, "", 0, 0)
+                        lines(247) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, "Categorical X", "", 0, 3, 0, 0, 0, "", 0, 0)
                         lines(314) = .BuildSizedButton(_ButtonType.TextBox_3, "Reference", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                         lines(315) = .BuildSizedButton(_ButtonType.TextBox_3, "Contrast", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                         lines(206) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Frequency", "", 0, 200, 0, 0, "", 0, 0, 0)
@@ -286,8 +286,8 @@ Namespace Reporting
                         lines(1) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Y", "", 0, 200, 0, 0, "", 0, 0, 0)
                         lines(2) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Exposure", "", 0, 200, 0, 0, "", 0, 0, 0)
                         lines(4) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Frequency", "", 0, 200, 0, 0, "", 0, 0, 0)
-                        lines(3) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Numeric X", "", 0, 3, 400, 0, 0, "", 0, 0)
-                        lines(98) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Categorical X", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(3) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, "Numeric X", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(98) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, "Categorical X", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(204) = .BuildSizedButton(_ButtonType.TextBox_3, "Reference", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                         lines(203) = .BuildSizedButton(_ButtonType.TextBox_3, "Contrast", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                         lines(206) = .BuildHeadingPanel("Model", 0, 0, 0)
@@ -362,9 +362,9 @@ Namespace Reporting
             ReDim lines(count)
             With calculator
                 .Push(130, 110)
-                lines(204) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Responses", "", 0, 3, 400, 0, 0, "", 0, 0)
-                lines(247) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Factors", "", 0, 3, 400, 0, 0, "", 0, 0)
-                lines(205) = .BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Covariates", "", 0, 3, 400, 0, 0, "", 0, 0)
+                lines(204) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Responses", "", 0, 3, 400, 0, 0, "", 0, 0)
+                lines(247) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Factors", "", 0, 3, 400, 0, 0, "", 0, 0)
+                lines(205) = .BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Covariates", "", 0, 3, 400, 0, 0, "", 0, 0)
                 lines(206) = .BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Frequency variable", "", 0, 400, 0, 0, "", 0, 0, 0)
                 lines(243) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Terms (0 main, 4 all)", "0", 0, 0, 110, 0, 0, "", 0, 0, 0, 0)
                 lines(30) = .BuildSizedButton(FENBEFEN.Enums._ButtonType.TextBox_3, "Model", "", 0, 0, 400, 0, 0, "", 0, 0, 0, 0)

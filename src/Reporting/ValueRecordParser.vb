@@ -12,7 +12,7 @@ Namespace Reporting
                     count = 5
                     ReDim lines(count)
                     calculator.Push(130, 110)
-                    lines(1) = calculator.BuildCheckedControl(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Y variables", "", 0, 3, 400)
+                    lines(1) = calculator.BuildVariableTextBox(FENBEFEN.Enums._ButtonType.TextBoxVarsMultiLine_0, "Y variables", "", 0, 3, 400)
                     lines(2) = calculator.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "X variable", "", 0, 200)
                     lines(3) = calculator.BuildPlainControl(FENBEFEN.Enums._ButtonType.TextBoxSingleVar_5, "Group variable", "", 0, 200)
                     lines(4) = calculator.ScatterPlotCommand(FENBEFEN.Enums._PlotSubType.ManyGroups, 5, lines)
@@ -51,7 +51,7 @@ Namespace Reporting
                     With calculator
                         .Push(150, 110)
                         lines(60) = .BuildHeadingPanel("Variables", 0, 0, 0)
-                        lines(1) = .BuildCheckedControl(_ButtonType.TextBoxVarsMultiLine_0, "Responses", "", 0, 3, 400, 0, 0, "", 0, 0)
+                        lines(1) = .BuildVariableTextBox(_ButtonType.TextBoxVarsMultiLine_0, "Responses", "", 0, 3, 400, 0, 0, "", 0, 0)
                         lines(2) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Parts", "", 0, 200, 0, 0, "", 0, 0, 0)
                         lines(6) = .BuildPlainControl(_ButtonType.TextBoxSingleVar_5, "Operators", "", 0, 200, 0, 0, "", 0, 0, 0)
                         lines(24) = .BuildSizedButton(_ButtonType.TextBox_3, "Operator name", "", 0, 0, 200, 0, 0, "", 0, 0, 0, 0)
