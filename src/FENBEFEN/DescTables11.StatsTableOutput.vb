@@ -98,11 +98,11 @@ Partial Public NotInheritable Class DescTables11
         ' is resolved.
         Select Case j.Columns
             Case 0
-                ComputeCellState(k, g, i, j)
+                PrepareTableCharts(k, g, i, j)
             Case 1
-                ComputePagedCellState(d, e, k, g, i, j)
+                PrepareChartsOneAxis(d, e, k, g, i, j)
             Case 2
-                ComputeRowState(d, e, k, g, i, j)
+                PrepareChartsTwoAxes(d, e, k, g, i, j)
         End Select
 
         If (CellCounter > 0) Then

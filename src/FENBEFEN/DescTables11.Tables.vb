@@ -226,19 +226,19 @@ Partial Public NotInheritable Class DescTables11
     End Function
 
     ''' <summary>The charts of a table of one break group (PrepareChartData), titled as the table.</summary>
-    Private Sub ComputeCellState(ByRef title As String, ByRef source As ClusterModel.Block, ByRef level As ClusterModel.Block, ByRef spec As ClusterModel.OutputSpec)
+    Private Sub PrepareTableCharts(ByRef title As String, ByRef source As ClusterModel.Block, ByRef level As ClusterModel.Block, ByRef spec As ClusterModel.OutputSpec)
         PrepareChartData(level, spec)
         title = level.Title
     End Sub
 
-    ''' <summary>The charts of table d of e of one group axis; see ComputeCellState.</summary>
-    Private Sub ComputePagedCellState(ByVal d As Integer, ByVal e As Integer, ByRef title As String, ByRef source As ClusterModel.Block, ByRef level As ClusterModel.Block, ByRef spec As ClusterModel.OutputSpec)
-        ComputeCellState(title, source, level, spec)
+    ''' <summary>The charts of table d of e of one group axis; see PrepareTableCharts.</summary>
+    Private Sub PrepareChartsOneAxis(ByVal d As Integer, ByVal e As Integer, ByRef title As String, ByRef source As ClusterModel.Block, ByRef level As ClusterModel.Block, ByRef spec As ClusterModel.OutputSpec)
+        PrepareTableCharts(title, source, level, spec)
     End Sub
 
-    ''' <summary>The charts of table d of e of two group axes; see ComputeCellState.</summary>
-    Private Sub ComputeRowState(ByVal d As Integer, ByVal e As Integer, ByRef title As String, ByRef source As ClusterModel.Block, ByRef level As ClusterModel.Block, ByRef spec As ClusterModel.OutputSpec)
-        ComputeCellState(title, source, level, spec)
+    ''' <summary>The charts of table d of e of two group axes; see PrepareTableCharts.</summary>
+    Private Sub PrepareChartsTwoAxes(ByVal d As Integer, ByVal e As Integer, ByRef title As String, ByRef source As ClusterModel.Block, ByRef level As ClusterModel.Block, ByRef spec As ClusterModel.OutputSpec)
+        PrepareTableCharts(title, source, level, spec)
     End Sub
 
 End Class
