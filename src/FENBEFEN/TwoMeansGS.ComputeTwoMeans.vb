@@ -28,7 +28,7 @@ Partial Public NotInheritable Class TwoMeansGS
                 ' Keeps an unsorted copy before the sort, so the original value order is still
                 ' available after X1 is sorted.
                 _savedX1 = CType(_looks(CurrentIndex).X1.Clone, Double())
-                ArraySorter.SortXY_2(CInt(.M1.N), _looks(CurrentIndex).X1)
+                ArraySorter.Sort(CInt(.M1.N), _looks(CurrentIndex).X1)
                 .M1.Median = Medians.PercentileValue(1, 0.5, CInt(.M1.N), _looks(CurrentIndex).X1)
 
                 Call NormalDistribution.LCLUCL_ORDER_STAT((.M1.N), 0.5, _looks(CurrentIndex).CIAlpha, LCL1, UCL1, P1)
@@ -50,7 +50,7 @@ Partial Public NotInheritable Class TwoMeansGS
                 ReDim Preserve _looks(CurrentIndex).X2(CInt(.M2.N))
                 ReDim Preserve Labels2(CInt(.M2.N))
                 _savedX2 = CType(_looks(CurrentIndex).X2.Clone, Double())
-                ArraySorter.SortXY_2(CInt(.M2.N), _looks(CurrentIndex).X2)
+                ArraySorter.Sort(CInt(.M2.N), _looks(CurrentIndex).X2)
                 .M2.Median = Medians.PercentileValue(1, 0.5, CInt(.M2.N), _looks(CurrentIndex).X2)
                 Call NormalDistribution.LCLUCL_ORDER_STAT((.M2.N), 0.5, _looks(CurrentIndex).CIAlpha, LCL2, UCL2, P2)
 

@@ -48,7 +48,7 @@ Partial Public NotInheritable Class TwoMeansGSa
 
                 ' The percentile, the median limits and the XMIN/XMAX picks below all read X1 as
                 ' ascending.
-                ArraySorter.SortXYArrays(CInt(.M1.N), .X1)
+                ArraySorter.Sort(CInt(.M1.N), .X1)
                 .M1.Median = Medians.PercentileValue(1, 0.5, CInt(.M1.N), .X1)
                 Call NormalDistribution.ConfIntQuantileSortedData(.M1.N, 0.5, .CIAlpha, ALT1, ALT2, ALPHA0)
                 ' ALT1 and ALT2 are ranks into the sorted data. A value of zero or less means no
@@ -70,7 +70,7 @@ Partial Public NotInheritable Class TwoMeansGSa
                 ReDim Preserve .X2(.M2.N), _labels2(.M2.N)
                 _doubleArrayTwo = CType(_looks(_currentIndex).X2.Clone(), Double())
 
-                ArraySorter.SortXYArrays(CInt(.M2.N), .X2)
+                ArraySorter.Sort(CInt(.M2.N), .X2)
                 .M2.Median = Medians.PercentileValue(1, 0.5, CInt(.M2.N), .X2)
                 Call NormalDistribution.ConfIntQuantileSortedData(.M2.N, 0.5, .CIAlpha, ALT3, ALT4, ALPHA1)
                 If ALT3 > 0# And ALT4 > 0# Then

@@ -121,14 +121,6 @@ Module ArraySorter
         Sort(n, values)
     End Sub
 
-    Sub SortXYArrays(ByVal n As Integer, ByRef values() As Double)
-        Sort(n, values)
-    End Sub
-
-    Sub SortXY_2(ByVal n As Integer, ByRef values() As Double)
-        Sort(n, values)
-    End Sub
-
     Sub Sort1Darray(ByVal n As Integer, ByRef values() As Double)
         Sort(n, values)
     End Sub
