@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class AnalysisState2
         On Error GoTo ErrorExit
         ' The error handler is only armed from here on, so a failure in the setup lines above goes
         ' straight to the caller.
-        ValueTools.OpenDatabase(LuDbId, RulerNames)
+        ValueTools.LoadLabels(LuDbId, RulerNames)
         ReportPrinter.ResetDocument(_sheet)
 
         _ratioType = CType(ExtraSettings(15).Values(0), FENBEFEN.Enums._RatioType)

@@ -10,7 +10,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
         ' Every exit path below restores the default cursor.
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         ReportSettings.RulerCounter = 0
-        ValueTools.DefaultDirectOptions(Ref, LineNames)
+        ValueTools.LoadLabels(Ref, LineNames)
         ' Errors raised before this line go to the caller. From here on they reset the cursor,
         ' show the fatal error and resume at PROC_EXIT.
         On Error GoTo PROC_ERR

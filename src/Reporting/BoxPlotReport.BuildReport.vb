@@ -32,7 +32,7 @@ Partial Friend NotInheritable Class BoxPlotReport
         ReportSettings.RulerCounter = 0
         Dim VPerm As Single = 0
         RandomSource.Seed(VPerm)
-        ValueTools.WriteRichTextBox(RespColGrpCol, _columnHeaders)
+        ValueTools.LoadLabels(RespColGrpCol, _columnHeaders)
 
         _firstLabel = ValueFormatter.FormatValue(_cells(151).ParagraphValues(0), _mode)
         _dataSourcePath = ValueFormatter.FormatValue(_cells(153).ParagraphValues(0), _mode)

@@ -34,7 +34,7 @@ Namespace Reporting
             ' at ErrExit, so the page range is still restored.
             On Error GoTo ErrorHandler
             PrintExtras.Procedure = 0
-            ValueTools.DisplayInputPage(ID, ColumnLabels)
+            ValueTools.LoadLabels(ID, ColumnLabels)
             ProgressReporter.DoEvents()
             OutputOptions = CType(CInt(Legends(110).OptionVal(0)), PrintOptions)
             Select Case OutputOptions

@@ -32,7 +32,7 @@ Partial Friend NotInheritable Class ChartCalculator2
         LabelCount = 1
         ChartTitle = "" 'only one line here
         'Get Columns---------------------------------------------------------------
-        ValueTools.GetColumns(columnIndex, Names) '(IN COMMON)
+        ValueTools.LoadLabels(columnIndex, Names) '(IN COMMON)
         '-------------------------------------------------------------------------
         Parameters.ChartType = 2 '0=xbar only for imr
         ' CalcRows and ChartRows are loaded from the same cells, so both start the first pass with

@@ -29,7 +29,7 @@ Namespace Reporting
             '================================
             _outputCount = 1
             _description = ""
-            ValueTools.GetHistoAndXbarChartRules(saveControl, Captions)
+            ValueTools.LoadLabels(saveControl, Captions)
 
             '===============================
             'get Analysis specific variables

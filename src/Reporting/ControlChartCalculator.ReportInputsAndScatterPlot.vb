@@ -25,7 +25,7 @@ Namespace Reporting
 
             InitRulers()
 
-            ValueTools.GetPatterns(Formtype, Labels)
+            ValueTools.LoadLabels(Formtype, Labels)
 
             Me.AxisName = ValueFormatter.GetFormat(Entries(169).ParagraphValues(0), SampleSize)
             Me.SeriesName = ValueFormatter.GetFormat(Entries(171).ParagraphValues(0), SampleSize)

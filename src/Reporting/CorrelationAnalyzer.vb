@@ -180,7 +180,7 @@ Namespace Reporting
             ReportSettings.RulerCounter = 0
             RandomSource.Seed(0.0!)
             InitializeRulers()
-            ValueTools.ReadOptions(Lines, ColumnHeaders) 'Read in Options Grid
+            ValueTools.LoadLabels(Lines, ColumnHeaders) 'Read in Options Grid
             Me.FooterText = ValueFormatter.GetFormat(ReportSections(169).VarValue(0), RowCount)
             Me.XAxisTitle = ValueFormatter.GetFormat(ReportSections(171).VarValue(0), RowCount)
             Me.ChartTitle = ValueFormatter.GetFormat(ReportSections(172).VarValue(0), RowCount)

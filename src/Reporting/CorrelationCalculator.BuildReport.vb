@@ -23,7 +23,7 @@ Namespace Reporting
 			' the handler is installed.
 			On Error GoTo ErrorHandler
 			' Read the parameters
-			ValueTools.ReadParameters(itemCount, SeriesNames)
+			ValueTools.LoadLabels(itemCount, SeriesNames)
 			DefaultPointStyle.PrecisionMode = CInt(Sections(15).Col(0))
 			' Option value 1 maps to precision mode 0, and every other value maps to 2.
 			If DefaultPointStyle.PrecisionMode = 1 Then

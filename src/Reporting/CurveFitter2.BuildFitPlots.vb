@@ -71,7 +71,7 @@ Partial Friend NotInheritable Class CurveFitter2
         On Error GoTo BadStuff
 
         ' Check for Data and Get Data
-        ValueTools.CheckForData(LastMode, Messages)
+        ValueTools.LoadLabels(LastMode, Messages)
         ' A stored 1 maps to FormatMode 0, and any other value maps to 2.
         FormatMode = CInt(ParamRecords(53).ParagraphValues(0))
         If FormatMode = 1 Then

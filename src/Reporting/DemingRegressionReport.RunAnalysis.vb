@@ -18,7 +18,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
 		On Error GoTo L1
 		' From here on any runtime error jumps to L1. L1 shows a fatal error and resumes at L0, so
 		' the display is refreshed and the cursor reset.
-		ValueTools.GetVariableIndices(VarNo, RowLabels)
+		ValueTools.LoadLabels(VarNo, RowLabels)
 		
 		'Set up the title ruler
 		ReportPrinter.InitializeRuler(Document.TitleRuler)

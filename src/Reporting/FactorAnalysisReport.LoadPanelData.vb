@@ -13,7 +13,7 @@ Namespace Reporting
             ' Runtime errors from here on show a fatal error and still refresh the page display
             ' through ErrorExit.
             On Error GoTo UserErrHandler
-            ValueTools.ProcName(Wkshtno, Messages)
+            ValueTools.LoadLabels(Wkshtno, Messages)
             FactorOptions = PlotSettings(10).Data(0)
             DecimalPlaces = PlotSettings(11).Data(0)
             ' A setting of 1 means no decimals. Any other value gives two.

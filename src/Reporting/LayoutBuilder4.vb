@@ -67,7 +67,7 @@ Friend NotInheritable Class LayoutBuilder4
 		' which restores the cursor and the warning settings.
 		On Error GoTo ErrorHandler
 
-		ValueTools.SetArrNDArrString(NbDatas, StringResources)
+		ValueTools.LoadLabels(NbDatas, StringResources)
 
 		' Decimals for proportions and statistics come from sheet cell 7. FormatDec0 formats the
 		' confidence level text, and FormatDec6 formats the inputs shown in formula cells.

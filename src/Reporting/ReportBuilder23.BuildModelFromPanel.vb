@@ -27,7 +27,7 @@ Partial Friend NotInheritable Class ReportBuilder23
         ' they are not trapped.
         On Error GoTo ErrHandler
 
-        ValueTools.LoadGlobals(PD, _notes)
+        ValueTools.LoadLabels(PD, _notes)
 
         ' Job Options
         _analysis.Title1 = _rulerList(252).ParmString(0)

@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class ReportBuilder25
         ' Errors raised before this line are not routed to ErrR.
         On Error GoTo ErrR
 
-        Call ValueTools.LoadProcedure(TestArea, _sectionNames)
+        Call ValueTools.LoadLabels(TestArea, _sectionNames)
 
         ReDim _settings.GroupNames(_settings.MaxGroup)
         For _fillIndex = 0 To _settings.MaxGroup

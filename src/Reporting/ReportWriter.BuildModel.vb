@@ -23,7 +23,7 @@ Partial Friend NotInheritable Class ReportWriter
         ' the error and resumes at Closing, so the page display is still refreshed.
         On Error GoTo ErrorHandler
 
-        ValueTools.GetDesignInformation(PNum, _columnHeaders)
+        ValueTools.LoadLabels(PNum, _columnHeaders)
         MathHelper.ReadNumber(_dataColumns(13).ParagraphValues(0), _model.Scaling, _plotHeight)
         _model.ModelType.Intercept = CInt(NewLateBinding.LateGet(Nothing, GetType(System.Math), StringTable.GetString(180515), New Object() {_dataColumns(6).ParagraphValues(0) - 1}, Nothing, Nothing, Nothing))
         ' NoInt is the complement of Intercept: Intercept 1 gives NoInt 0, and Intercept 0 gives

@@ -23,7 +23,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         ' cursor, reports the error and continues at CLEAN_UP, so the page display is still
         ' refreshed.
         On Error GoTo TRAP_ERROR
-        ValueTools.CheckVariables(Mode, RowNames)
+        ValueTools.LoadLabels(Mode, RowNames)
 
         ' The results are created here before the tests fill them in further down.
         HypothesisTests.CreateMannWhitneyResult(MannWhitneyPrimary)

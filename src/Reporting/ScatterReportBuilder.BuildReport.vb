@@ -40,7 +40,7 @@ Namespace Reporting
 
             ' Errors raised before this line are not caught by lErrorHandler.
             On Error GoTo lErrorHandler
-            Call ValueTools.CheckVariableCount(status, RowHeadings)
+            Call ValueTools.LoadLabels(status, RowHeadings)
 
             ReDim ChartDataSource.C_Strings(ChartDataSource.NumGroups)
             ' The group labels come from items 386 to 400, one for each group index 0 to 14.

@@ -18,7 +18,7 @@ Namespace Reporting
             'Set up error trapping
             On Error GoTo ErrHandler
 
-            ValueTools.InitErr(Action, _messageTexts)
+            ValueTools.LoadLabels(Action, _messageTexts)
 
             Epoch = CInt(Bands(210).Matrix(0))
             CellWriter.ReadVariables(Bands(204).Matrix(0), 0, 0, Generation, Factors)

@@ -16,30 +16,6 @@ Partial Module ValueTools
         Next
     End Sub
 
-    Sub BuildParameterList(ByVal procedureId As Integer, ByRef texts() As String)
-        LoadLabels(procedureId, texts)
-    End Sub
-
-    Sub CheckForData(ByVal procedureId As Integer, ByRef texts() As String)
-        LoadLabels(procedureId, texts)
-    End Sub
-
-    Sub CheckVariableCount(ByVal procedureId As Integer, ByRef texts() As String)
-        LoadLabels(procedureId, texts)
-    End Sub
-
-    Sub CheckVariables(ByVal procedureId As Integer, ByRef texts() As String)
-        LoadLabels(procedureId, texts)
-    End Sub
-
-    Sub DefaultDirectOptions(ByVal procedureId As Integer, ByRef texts() As String)
-        LoadLabels(procedureId, texts)
-    End Sub
-
-    Sub DisplayInputPage(ByVal procedureId As Integer, ByRef texts() As String)
-        LoadLabels(procedureId, texts)
-    End Sub
-
     Sub FillLabels(ByVal procedureId As Integer, ByRef texts() As String)
         LoadLabels(procedureId, texts)
     End Sub
@@ -48,31 +24,7 @@ Partial Module ValueTools
         LoadLabels(procedureId, texts)
     End Sub
 
-    Sub GetColumns(ByVal procedureId As Integer, ByRef texts() As String)
-        LoadLabels(procedureId, texts)
-    End Sub
-
-    Sub GetDesignInformation(ByVal procedureId As Integer, ByRef texts() As String)
-        LoadLabels(procedureId, texts)
-    End Sub
-
-    Sub GetHistoAndXbarChartRules(ByVal procedureId As Integer, ByRef texts() As String)
-        LoadLabels(procedureId, texts)
-    End Sub
-
-    Sub GetPatterns(ByVal procedureId As Integer, ByRef texts() As String)
-        LoadLabels(procedureId, texts)
-    End Sub
-
     Sub GetStaticTitle(ByVal procedureId As Integer, ByRef texts() As String)
-        LoadLabels(procedureId, texts)
-    End Sub
-
-    Sub GetVariableIndices(ByVal procedureId As Integer, ByRef texts() As String)
-        LoadLabels(procedureId, texts)
-    End Sub
-
-    Sub InitErr(ByVal procedureId As Integer, ByRef texts() As String)
         LoadLabels(procedureId, texts)
     End Sub
 
@@ -85,10 +37,6 @@ Partial Module ValueTools
     End Sub
 
     Sub InitializeStrings(ByVal procedureId As Integer, ByRef texts() As String)
-        LoadLabels(procedureId, texts)
-    End Sub
-
-    Sub InitializeVariables(ByVal procedureId As Integer, ByRef texts() As String)
         LoadLabels(procedureId, texts)
     End Sub
 
@@ -109,10 +57,6 @@ Partial Module ValueTools
     End Sub
 
     Sub LoadDescriptions(ByVal procedureId As Integer, ByRef texts() As String)
-        LoadLabels(procedureId, texts)
-    End Sub
-
-    Sub LoadGlobals(ByVal procedureId As Integer, ByRef texts() As String)
         LoadLabels(procedureId, texts)
     End Sub
 
@@ -141,10 +85,6 @@ Partial Module ValueTools
     End Sub
 
     Sub LoadProcStrings(ByVal procedureId As Integer, ByRef texts() As String)
-        LoadLabels(procedureId, texts)
-    End Sub
-
-    Sub LoadProcedure(ByVal procedureId As Integer, ByRef texts() As String)
         LoadLabels(procedureId, texts)
     End Sub
 
@@ -180,31 +120,7 @@ Partial Module ValueTools
         LoadLabels(procedureId, texts)
     End Sub
 
-    Sub OpenDatabase(ByVal procedureId As Integer, ByRef texts() As String)
-        LoadLabels(procedureId, texts)
-    End Sub
-
-    Sub ProcName(ByVal procedureId As Integer, ByRef texts() As String)
-        LoadLabels(procedureId, texts)
-    End Sub
-
     Sub ReadLabels(ByVal procedureId As Integer, ByRef texts() As String)
-        LoadLabels(procedureId, texts)
-    End Sub
-
-    Sub ReadOptions(ByVal procedureId As Integer, ByRef texts() As String)
-        LoadLabels(procedureId, texts)
-    End Sub
-
-    Sub ReadParameters(ByVal procedureId As Integer, ByRef texts() As String)
-        LoadLabels(procedureId, texts)
-    End Sub
-
-    Sub SetArrNDArrString(ByVal procedureId As Integer, ByRef texts() As String)
-        LoadLabels(procedureId, texts)
-    End Sub
-
-    Sub WriteRichTextBox(ByVal procedureId As Integer, ByRef texts() As String)
         LoadLabels(procedureId, texts)
     End Sub
 

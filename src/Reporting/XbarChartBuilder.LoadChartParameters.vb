@@ -27,7 +27,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
         On Error GoTo PassErr
         _annotationCount = 1
         _annotationText = ""
-        ValueTools.BuildParameterList(procNumber, _noteTexts)   ' create parameter string
+        ValueTools.LoadLabels(procNumber, _noteTexts)   ' create parameter string
         _chartParams.RangeChart = _annotationItems(14).ParagraphValues(0)
         _chartParams.showCusum = _annotationItems(54).ParagraphValues(0)
         _chartParams.CusumH = MathHelper.ReadDouble(_annotationItems(121).ParagraphValues(0))

@@ -30,7 +30,7 @@ Namespace Reporting
             On Error GoTo ERR1
             SummaryRowCount = 1 'cancel display if error encountered
             ChartTitle = ""
-            ValueTools.InitializeVariables(procIndex, _columnHeaders) 'initialize variables
+            ValueTools.LoadLabels(procIndex, _columnHeaders) 'initialize variables
             ' The calculation rows and the charted rows are read from the same records, so both
             ' ranges start out identical.
             ChartParameters.RangeChart = CInt(ChartRecords(14).value(0))
@@ -284,7 +284,7 @@ Namespace Reporting
                 _doseBins(_pageWidth) = _doseMax
             Next
             ' Fills CountTable(2..25) from _columnHeaders(51..74) and CountWeights(2..25) from
-            ' _columnHeaders(76..99). These entries are loaded by InitializeVariables.
+            ' _columnHeaders(76..99). These entries are loaded by LoadLabels.
             For _pageWidth = 2 To 25
                 CountTable(_pageWidth) = MathHelper.ParseValue(_columnHeaders(_pageWidth + 49))
             Next
