@@ -10,7 +10,7 @@ Partial Public NotInheritable Class InformationFrm
 
     Private Sub Form_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
         If FormLoadedBefore = False Then
-            DpiScaler.GWinForm(Me, False)
+            DpiScaler.SetScaling(Me, False)
             ProgressReporter.ChangeFrmToTT(ProgressReporter.DialogKind.Information, PreviousForm, Me)
             NoteWriter.ChangeLanguage(Me, NoteWriter.LanguageKind.Current)
             FormLoadedBefore = True
@@ -105,7 +105,7 @@ Partial Public NotInheritable Class InformationFrm
                                  SystemIcons.Information, 666, 480, BasicForm, True, ReportSettings.GraphicsNum, MessageBoxButtons.OK)
                 ' Only a ticked box is written to the user settings.
                 If ReportSettings.GraphicsNum = 1 Then
-                    DpiScaler.ManageCheckData(DpiScaler.ConfigStore.UserSettings, LanguageManager.GetStringByID(163172), LanguageManager.GetStringByID(204768), Trim(CStr(ReportSettings.GraphicsNum)), True)
+                    DpiScaler.SaveSetting(DpiScaler.ConfigStore.UserSettings, LanguageManager.GetStringByID(163172), LanguageManager.GetStringByID(204768), Trim(CStr(ReportSettings.GraphicsNum)), True)
                 End If
                 ' This is set even when the box was left unticked, so the notice does not show
                 ' again while this flag stays set.

@@ -173,7 +173,7 @@ Partial Public NotInheritable Class OutputFrm
             UpdateWindowTitle()
 
 
-            DpiScaler.SetSingleForm(Me, False)
+            DpiScaler.SetScaling(Me, False)
             DpiScaler.SetForm(Me, 1330, 886, 830, 530, "")
             ' Captured after SetForm has placed the window; ShowOutputFrm moves the window back to
             ' this point.

@@ -137,7 +137,7 @@ Partial Public Class PanelFrm
    End Sub
 
    Private Sub OnFormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-      DpiScaler.SetFormSizeLocationTwips(Me)
+      DpiScaler.SaveWindowPosition(Me)
       ' These keys must stay the same as the ones read on load. _flagF is read back through
       ' SetVisible, _flagH through SetCollapsed, and the splitter distance goes back into
       ' SplitContainerA.

@@ -286,9 +286,9 @@ Partial Public NotInheritable Class PanelFrm
         ButBottom = NextBtnTop - ButtonTopAdj - 1
         'Select the type of button
         If UseDpiScaling Then
-            SBoxTop = DpiScaler.FrmHun(SBoxTop)
-            BoxBottom = DpiScaler.FrmHun(BoxBottom)
-            ButBottom = DpiScaler.FrmHun(ButBottom)
+            SBoxTop = DpiScaler.ScaleY(SBoxTop)
+            BoxBottom = DpiScaler.ScaleY(BoxBottom)
+            ButBottom = DpiScaler.ScaleY(ButBottom)
         End If
         Select Case ButtonTypeN
             Case Enums._ButtonType.TextBoxVarsMultiLine_0, Enums._ButtonType.TextBoxSingleVar_5, Enums._ButtonType.TextBoxSingleVar_13, Enums._ButtonType.TextBoxVarsMultiLine_30, Enums._ButtonType.TextBoxSingleVar_31, Enums._ButtonType.TextBoxSingleVarOutput_49, Enums._ButtonType.TextBoxVarsMultiLineOutput_99
@@ -302,15 +302,15 @@ Partial Public NotInheritable Class PanelFrm
                 ObjHeight = NextBtnTop - ButtonTopAdj '3
                 ' The list top is scaled only under UseDpiScaling, but the button gaps are always
                 ' scaled.
-                If UseDpiScaling Then ObjHeight = DpiScaler.FrmHun(ObjHeight)
+                If UseDpiScaling Then ObjHeight = DpiScaler.ScaleY(ObjHeight)
                 CheckedListbox1(CurrPanel).Top = ObjHeight
-                Button1(CurrPanel).Top = CheckedListbox1(CurrPanel).Top - DpiScaler.FrmHun(1)
-                Button2(CurrPanel).Top = Button1(CurrPanel).Bottom + DpiScaler.FrmHun(2)
+                Button1(CurrPanel).Top = CheckedListbox1(CurrPanel).Top - DpiScaler.ScaleY(1)
+                Button2(CurrPanel).Top = Button1(CurrPanel).Bottom + DpiScaler.ScaleY(2)
                 ' Button3 and Button4 are stacked so the pair ends at the list's bottom. Button3
                 ' sits two of its own heights plus one scaled unit above that bottom, and Button4
                 ' starts two units below Button3.
-                Button3(CurrPanel).Top = CheckedListbox1(CurrPanel).Bottom - 2 * Button3(CurrPanel).Height - DpiScaler.FrmHun(1)
-                Button4(CurrPanel).Top = Button3(CurrPanel).Bottom + DpiScaler.FrmHun(2)
+                Button3(CurrPanel).Top = CheckedListbox1(CurrPanel).Bottom - 2 * Button3(CurrPanel).Height - DpiScaler.ScaleY(1)
+                Button4(CurrPanel).Top = Button3(CurrPanel).Bottom + DpiScaler.ScaleY(2)
 
             Case Enums._ButtonType.TextBox_3, Enums._ButtonType.Spin_7, Enums._ButtonType.TextBoxScroll_33
                 Textbox1(CurrPanel).Top = BoxBottom
@@ -322,7 +322,7 @@ Partial Public NotInheritable Class PanelFrm
                 SpreadsheetPanel(CurrPanel).Top = BoxBottom
                 ' The button goes below the panel's Bottom, so the panel's height must already be
                 ' final.
-                Button1(CurrPanel).Top = SpreadsheetPanel(CurrPanel).Bottom + DpiScaler.FrmHun(3)
+                Button1(CurrPanel).Top = SpreadsheetPanel(CurrPanel).Bottom + DpiScaler.ScaleY(3)
 
             Case Enums._ButtonType.TextBox_15
                 Textbox1(CurrPanel).Top = SBoxTop
@@ -361,14 +361,14 @@ Partial Public NotInheritable Class PanelFrm
 
             Case Enums._ButtonType.CheckBoxPicButton_14, Enums._ButtonType.CheckBoxPicButton_21
                 ObjHeight = NextBtnTop + 20
-                If UseDpiScaling Then ObjHeight = DpiScaler.FrmHun(ObjHeight)
+                If UseDpiScaling Then ObjHeight = DpiScaler.ScaleY(ObjHeight)
                 Checkbox1(CurrPanel).Top = SBoxTop
                 Picturebox1(CurrPanel).Top = ObjHeight
                 Button1(CurrPanel).Top = ObjHeight
 
             Case Enums._ButtonType.PicBoxSymbols_16, Enums._ButtonType.PicBoxAxis_18, Enums._ButtonType.PicBoxTickGrid_19, Enums._ButtonType.PicBoxSingleColor_20, Enums._ButtonType.PicBoxLines_23, Enums._ButtonType.PicBoxButton_Blend_39
                 ObjHeight = NextBtnTop + 20
-                If UseDpiScaling Then ObjHeight = DpiScaler.FrmHun(ObjHeight)
+                If UseDpiScaling Then ObjHeight = DpiScaler.ScaleY(ObjHeight)
                 Picturebox1(CurrPanel).Top = ObjHeight
                 Button1(CurrPanel).Top = ObjHeight
 
@@ -400,30 +400,30 @@ Partial Public NotInheritable Class PanelFrm
 
             Case Enums._ButtonType.ButtonAction_97
                 ObjHeight = NextBtnTop - 4
-                If UseDpiScaling Then ObjHeight = DpiScaler.FrmHun(ObjHeight)
+                If UseDpiScaling Then ObjHeight = DpiScaler.ScaleY(ObjHeight)
                 Button1(CurrPanel).Top = ObjHeight
 
             Case Enums._ButtonType.RadioButton_25
                 ObjHeight = NextBtnTop - 2
-                If UseDpiScaling Then ObjHeight = DpiScaler.FrmHun(ObjHeight)
+                If UseDpiScaling Then ObjHeight = DpiScaler.ScaleY(ObjHeight)
                 RadioButton1(CurrPanel).Top = ObjHeight
 
             Case Enums._ButtonType.TextBoxDataBaseName_32
                 ObjHeight = NextBtnTop - 1
-                If UseDpiScaling Then ObjHeight = DpiScaler.FrmHun(ObjHeight)
+                If UseDpiScaling Then ObjHeight = DpiScaler.ScaleY(ObjHeight)
                 Textbox1(CurrPanel).Top = SBoxTop
                 Button1(CurrPanel).Top = ObjHeight
 
             Case Enums._ButtonType.PicBoxSingleColorNoButton_34, Enums._ButtonType.PicBoxLines_35
                 ObjHeight = NextBtnTop + 20
-                If UseDpiScaling Then ObjHeight = DpiScaler.FrmHun(ObjHeight)
+                If UseDpiScaling Then ObjHeight = DpiScaler.ScaleY(ObjHeight)
                 Picturebox1(CurrPanel).Top = ObjHeight
             Case Enums._ButtonType.HeadingPanel_36
                 ' A hint containing this string moves HeadingPanel1, 8 units higher. Otherwise
                 ' HeadingPanel2 is placed at SBoxTop.
                 If InStr(TextStr, StringTable.GetString(336934)) Then
                     ObjHeight = NextBtnTop - 4 - 4
-                    If UseDpiScaling Then ObjHeight = DpiScaler.FrmHun(ObjHeight)
+                    If UseDpiScaling Then ObjHeight = DpiScaler.ScaleY(ObjHeight)
                     HeadingPanel1(CurrPanel).Top = ObjHeight
                 Else
                     HeadingPanel2(CurrPanel).Top = SBoxTop
@@ -431,7 +431,7 @@ Partial Public NotInheritable Class PanelFrm
 
             Case Enums._ButtonType.Line_51
                 ObjHeight = NextBtnTop - 4 - 4
-                If UseDpiScaling Then ObjHeight = DpiScaler.FrmHun(ObjHeight)
+                If UseDpiScaling Then ObjHeight = DpiScaler.ScaleY(ObjHeight)
                 HeadingPanel1(CurrPanel).Top = ObjHeight
             Case Enums._ButtonType.OldShape_37 ' use 'OldShape_37' to blank out unused buttons
 
@@ -440,8 +440,8 @@ Partial Public NotInheritable Class PanelFrm
                 ObjHeight = NextBtnTop + 18
                 ObjHeight2 = NextBtnTop + 52
                 If UseDpiScaling Then
-                    ObjHeight = DpiScaler.FrmHun(ObjHeight)
-                    ObjHeight2 = DpiScaler.FrmHun(ObjHeight2)
+                    ObjHeight = DpiScaler.ScaleY(ObjHeight)
+                    ObjHeight2 = DpiScaler.ScaleY(ObjHeight2)
                 End If
                 Checkbox1(CurrPanel).Top = SBoxTop
                 Picturebox1(CurrPanel).Top = ObjHeight

@@ -23,7 +23,7 @@ Partial Public Class PanelFrm
 			.RowCount = 100
 			.ColumnCount = 100
 			
-			.ColumnHeader.Rows(0).Height = DpiScaler.TwipsToPixelsY(22)
+			.ColumnHeader.Rows(0).Height = DpiScaler.ScaleY(22)
 			
 			.RowHeader.Columns(0).Width = ColumnWidthCalculator.RowHeaderColWidth(TheSheet, Spreadsheet(WhichROC))
 			
@@ -61,12 +61,12 @@ Partial Public Class PanelFrm
 					.ColumnHeaderAutoText = FarPoint.Win.Spread.HeaderAutoText.Blank
 					.RowHeaderAutoText = FarPoint.Win.Spread.HeaderAutoText.Blank
 					
-					.Rows.Default.Height = DpiScaler.TwipsToPixelsY(26)
-					.Columns.Default.Width = DpiScaler.TwipsToPixelsY(75)
+					.Rows.Default.Height = DpiScaler.ScaleY(26)
+					.Columns.Default.Width = DpiScaler.ScaleY(75)
 					
 					.GrayAreaBackColor = System.Drawing.Color.White
 					
-					.Columns(0).Width = DpiScaler.TwipsToPixelsY(118)
+					.Columns(0).Width = DpiScaler.ScaleY(118)
 					.Columns(0).BackColor = System.Drawing.Color.FromArgb(CType(248, Byte), CType(250, Byte), CType(252, Byte))
 					
 					.Rows(0).BackColor = System.Drawing.Color.LightGray
@@ -128,12 +128,12 @@ Partial Public Class PanelFrm
 					.ColumnHeaderAutoText = FarPoint.Win.Spread.HeaderAutoText.Blank
 					.RowHeaderAutoText = FarPoint.Win.Spread.HeaderAutoText.Blank
 					
-					.Rows.Default.Height = DpiScaler.TwipsToPixelsY(26)
-					.Columns.Default.Width = DpiScaler.TwipsToPixelsY(75)
+					.Rows.Default.Height = DpiScaler.ScaleY(26)
+					.Columns.Default.Width = DpiScaler.ScaleY(75)
 					
 					.GrayAreaBackColor = System.Drawing.Color.White
 					
-					.Columns(0).Width = DpiScaler.TwipsToPixelsY(118)
+					.Columns(0).Width = DpiScaler.ScaleY(118)
 					.Columns(0).BackColor = System.Drawing.Color.FromArgb(CType(248, Byte), CType(250, Byte), CType(252, Byte))
 					
 					.Rows(0).BackColor = System.Drawing.Color.FromArgb(CType(255, Byte), CType(255, Byte), CType(243, Byte))
@@ -181,12 +181,12 @@ Partial Public Class PanelFrm
 					.ColumnHeaderAutoText = FarPoint.Win.Spread.HeaderAutoText.Blank
 					.RowHeaderAutoText = FarPoint.Win.Spread.HeaderAutoText.Blank
 					
-					.Rows.Default.Height = DpiScaler.TwipsToPixelsY(26)
-					.Columns.Default.Width = DpiScaler.TwipsToPixelsY(75)
+					.Rows.Default.Height = DpiScaler.ScaleY(26)
+					.Columns.Default.Width = DpiScaler.ScaleY(75)
 					
 					.GrayAreaBackColor = System.Drawing.Color.White
 					
-					.Columns(0).Width = DpiScaler.TwipsToPixelsY(118)
+					.Columns(0).Width = DpiScaler.ScaleY(118)
 					.Columns(0).BackColor = System.Drawing.Color.FromArgb(CType(248, Byte), CType(250, Byte), CType(252, Byte))
 					
 					.Rows(0).BackColor = System.Drawing.Color.LightGray

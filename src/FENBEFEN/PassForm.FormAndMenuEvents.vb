@@ -118,7 +118,7 @@ Partial Public NotInheritable Class PassForm
         End If
         UpdateControlVisibility()
 
-        DpiScaler.SizeMain(ContentPanel)
+        DpiScaler.PANELFitTextInTextBox(ContentPanel)
         ContentPanel.Refresh()
         Panel2.Refresh()
     End Sub
@@ -144,7 +144,7 @@ Partial Public NotInheritable Class PassForm
     End Sub
 
     Private Sub HandlePanelResize(d As Object, e As EventArgs) Handles Me.Shown
-        DpiScaler.SizeMain(ContentPanel)
+        DpiScaler.PANELFitTextInTextBox(ContentPanel)
     End Sub
 
     Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal keyData As Keys) As Boolean

@@ -94,17 +94,6 @@ Module DpiScaler
         Return ScaleX(pixels)
     End Function
 
-    Public Function FrmHun(ByVal pixels As Integer) As Integer
-        Return ScaleY(pixels)
-    End Function
-
-    ''' <summary>
-    ''' Sheet row heights and column widths, given in 96-dpi pixels.
-    ''' </summary>
-    Public Function TwipsToPixelsY(ByVal pixels As Integer) As Integer
-        Return ScaleY(pixels)
-    End Function
-
     ''' <summary>
     ''' Scales a form laid out at 96 dpi to the screen; fonts too when scaleFonts is set.
     ''' </summary>
@@ -115,15 +104,7 @@ Module DpiScaler
         If scaleFonts Then frm.Font = New Font(frm.Font.FontFamily, frm.Font.Size * FactorY(), frm.Font.Style)
     End Sub
 
-    Public Sub GWinForm(ByVal frm As Form, ByVal scaleFonts As Boolean)
-        SetScaling(frm, scaleFonts)
-    End Sub
-
     Public Sub ScaleForm(ByVal frm As Form, ByVal scaleFonts As Boolean)
-        SetScaling(frm, scaleFonts)
-    End Sub
-
-    Public Sub SetSingleForm(ByVal frm As Form, ByVal scaleFonts As Boolean)
         SetScaling(frm, scaleFonts)
     End Sub
 
@@ -180,10 +161,6 @@ Module DpiScaler
     End Sub
 
     Public Sub ScalePanel(ByVal panel As Control)
-        PANELFitTextInTextBox(panel)
-    End Sub
-
-    Public Sub SizeMain(ByVal panel As Control)
         PANELFitTextInTextBox(panel)
     End Sub
 
@@ -259,10 +236,6 @@ Module DpiScaler
     Public Sub SaveWindowPosition(ByVal frm As Form)
         Dim b As Rectangle = If(frm.WindowState = FormWindowState.Normal, frm.Bounds, frm.RestoreBounds)
         SaveSetting(ConfigStore.Settings, frm.Name, "Bounds", String.Join(",", b.X, b.Y, b.Width, b.Height), True)
-    End Sub
-
-    Public Sub SetFormSizeLocationTwips(ByVal frm As Form)
-        SaveWindowPosition(frm)
     End Sub
 
     Public Sub HideForm(ByVal frm As Form)
@@ -404,10 +377,6 @@ Module DpiScaler
     End Sub
 
     Public Sub SetIniValue(ByVal store As ConfigStore, ByVal section As String, ByVal key As String, ByVal value As String, ByVal flush As Boolean)
-        SaveSetting(store, section, key, value, flush)
-    End Sub
-
-    Public Sub ManageCheckData(ByVal store As ConfigStore, ByVal section As String, ByVal key As String, ByVal value As String, ByVal flush As Boolean)
         SaveSetting(store, section, key, value, flush)
     End Sub
 
