@@ -59,7 +59,7 @@ Partial Public NotInheritable Class DescTables11
             widthCount = StringSplitter.SplitList(CStr(Records(69).ParagraphValues(0)), widthTexts)
             ReDim PrintExtra.CustomColumnWidths(widthCount)
             For widthIndex = 1 To widthCount
-                PrintExtra.CustomColumnWidths(widthIndex) = CSng(ProgressReporter.ConvertWidth(Math.Abs(MathHelper.ToNumber(widthTexts(widthIndex)))))
+                PrintExtra.CustomColumnWidths(widthIndex) = CSng(ProgressReporter.InchesToTwips(Math.Abs(MathHelper.ToNumber(widthTexts(widthIndex)))))
             Next widthIndex
 
             TableKind = CInt(Records(35).ParagraphValues(0))

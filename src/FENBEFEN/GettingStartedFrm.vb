@@ -21,7 +21,7 @@ Public NotInheritable Class GettingStartedFrm
 
             DpiScaler.CentreForm(Me, False)
 
-            ProgressReporter.ReSizeForm(ProgressReporter.DialogKind.Help, _ownerForm, Me)
+            ProgressReporter.PositionDialog(ProgressReporter.DialogKind.Help, _ownerForm, Me)
 
             ' Setting Checked here raises CheckedChanged while Loaded is still False, so the saved
             ' value is shown without being written back. Loaded must be set only after this line.

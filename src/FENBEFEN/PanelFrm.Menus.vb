@@ -242,7 +242,7 @@ Partial Public NotInheritable Class PanelFrm
                 Application.DoEvents()
                 Response = 1
 
-                ProgressReporter.LoadFormControls(Response, Me, AppContext.ActiveDocument.OptionsForm)
+                ProgressReporter.PlaceOptionsDialog(Response, Me, AppContext.ActiveDocument.OptionsForm)
                 Response = AppContext.ActiveDocument.OptionsForm.ShowDialog()
                 ' OptionsForm is disposed as soon as the modal dialog closes.
                 AppContext.ActiveDocument.OptionsForm.Dispose()

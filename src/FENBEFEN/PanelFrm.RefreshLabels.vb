@@ -25,12 +25,12 @@ Partial Public NotInheritable Class PanelFrm
                 ' Labels are refreshed only when ControlDefs(108) holds 0; otherwise they keep
                 ' their previous text.
                 If ControlDefs(108).ParagraphValues(0) = 0 Then
-                    Label1(14).Text = ProgressReporter.FormatDigits(CStr(ControlDefs(64).ParagraphValues(0)), DigitsAfterDecimal)
-                    Label1(16).Text = ProgressReporter.FormatDigits(CStr(ControlDefs(65).ParagraphValues(0)), DigitsAfterDecimal)
-                    Label1(10).Text = ProgressReporter.FormatDigits(CStr(ControlDefs(68).ParagraphValues(0)), DigitsAfterDecimal)
-                    Label1(11).Text = ProgressReporter.FormatDigits(CStr(ControlDefs(69).ParagraphValues(0)), DigitsAfterDecimal)
-                    Label1(8).Text = ProgressReporter.FormatDigits(CStr(ControlDefs(66).ParagraphValues(0)), DigitsAfterDecimal)
-                    Label1(9).Text = ProgressReporter.FormatDigits(CStr(ControlDefs(67).ParagraphValues(0)), DigitsAfterDecimal)
+                    Label1(14).Text = ProgressReporter.AddSpaces(CStr(ControlDefs(64).ParagraphValues(0)), DigitsAfterDecimal)
+                    Label1(16).Text = ProgressReporter.AddSpaces(CStr(ControlDefs(65).ParagraphValues(0)), DigitsAfterDecimal)
+                    Label1(10).Text = ProgressReporter.AddSpaces(CStr(ControlDefs(68).ParagraphValues(0)), DigitsAfterDecimal)
+                    Label1(11).Text = ProgressReporter.AddSpaces(CStr(ControlDefs(69).ParagraphValues(0)), DigitsAfterDecimal)
+                    Label1(8).Text = ProgressReporter.AddSpaces(CStr(ControlDefs(66).ParagraphValues(0)), DigitsAfterDecimal)
+                    Label1(9).Text = ProgressReporter.AddSpaces(CStr(ControlDefs(67).ParagraphValues(0)), DigitsAfterDecimal)
 
                     Count1 = 0
                     ' Math.Abs keeps every total non-negative; the zero guards, the GrandTota test

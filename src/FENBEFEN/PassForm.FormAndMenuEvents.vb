@@ -300,7 +300,7 @@ Partial Public NotInheritable Class PassForm
     Private Sub ShowOptionsDialog(ByVal sender As Object, ByVal e As EventArgs) Handles Menu_Home_Options.Click
         Application.DoEvents()
         Dim OptionType As Integer = 1
-        ProgressReporter.Initialize(OptionType, Me, AppContext.ActiveDocument.OptionsFrm)
+        ProgressReporter.PlaceOptionsDialog(OptionType, Me, AppContext.ActiveDocument.OptionsFrm)
 
         Dim dresult As DialogResult = AppContext.ActiveDocument.OptionsFrm.ShowDialog()
         ' The options form is disposed once its dialog closes.

@@ -35,7 +35,7 @@ Namespace Reporting
             For RowIndex2 = 1 To Parameters2.Summary.Total
                 ' Every 20th row resets the progress reporter and notes the row number.
                 If RowIndex2 Mod 20 = 0 Then
-                    ProgressReporter.Reset()
+                    ProgressReporter.DoEvents()
                     RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, ResourceStrings.GetText(920181) & RowIndex2)
                 End If
                 ' Rows rejected by the filter are only counted.

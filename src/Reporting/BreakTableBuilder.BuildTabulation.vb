@@ -133,7 +133,7 @@ Namespace Reporting
             p = StringSplitter.SplitFields(CStr(Legends(39).OptionVal(0)), ColWidthStr)
             ReDim PrintExtras.CustomColumnWidths(p)
             For i = 1 To p
-                PrintExtras.CustomColumnWidths(i) = CSng(ProgressReporter.RoundValue(Math.Abs(MathHelper.ReadDouble(ColWidthStr(i)))))
+                PrintExtras.CustomColumnWidths(i) = CSng(ProgressReporter.InchesToTwips(Math.Abs(MathHelper.ReadDouble(ColWidthStr(i)))))
             Next i
             HasTotal = 1
             TitleMode = CInt(Legends(35).OptionVal(0))

@@ -239,9 +239,9 @@ Namespace Reporting
             For _rowIndex = 1 To _format.BlockCount
                 For _columnCount = 1 To _format.ResponseCount
                     With _seriesData(_rowIndex).Responses(_columnCount)
-                        ProgressReporter.ComputeDescriptives(.Count, .AllValues, .Freqs, .TotalN, .Sorted, .SortedFreqs, .Descriptives)
-                        ProgressReporter.ComputeDescriptives(.Count0, .Values0, .Freqs0, .TotalN0, .Sorted0, .SortedFreqs0, .Descriptives0)
-                        ProgressReporter.ComputeDescriptives(.Count1, .Values1, .Freqs1, .TotalN1, .Sorted1, .SortedFreqs1, .Descriptives1)
+                        ProgressReporter.TabulateValues(.Count, .AllValues, .Freqs, .TotalN, .Sorted, .SortedFreqs, .Descriptives)
+                        ProgressReporter.TabulateValues(.Count0, .Values0, .Freqs0, .TotalN0, .Sorted0, .SortedFreqs0, .Descriptives0)
+                        ProgressReporter.TabulateValues(.Count1, .Values1, .Freqs1, .TotalN1, .Sorted1, .SortedFreqs1, .Descriptives1)
 
                         ' StdDev is sqrt(|_xValues(2)| / (_maxX - 1)). For example, 8 with _maxX =
                         ' 5 gives sqrt(2) = 1.414. Abs keeps Sqrt from receiving a negative value.

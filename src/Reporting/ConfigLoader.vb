@@ -23,7 +23,7 @@ Module ConfigLoader
     Public Sub OptionsDlg()
         Dim page As Integer = 1
         With AppContext.ActiveDocument
-            ProgressReporter.Initialize(page, Form.ActiveForm, .OptionsForm)
+            ProgressReporter.PlaceOptionsDialog(page, Form.ActiveForm, .OptionsForm)
             .OptionsForm.ShowDialog()
             .OptionsForm.Dispose()
         End With

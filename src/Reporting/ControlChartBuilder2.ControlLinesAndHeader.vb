@@ -151,7 +151,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 		For ReplicateCount = 1 To _chartParams.obscount
 			' Every 1000 subgroups, the progress is reset and the count is written to the notes.
 			If ReplicateCount Mod 1000 = 0 Then
-				ProgressReporter.Reset()
+				ProgressReporter.DoEvents()
 				RichTextHelper.AppendNote(_panel.RichTextBox_Notes, ResourceStrings.GetText(570922) & ReplicateCount)
 			End If
 			' Column 1 receives the mean. Column 2 receives the range or the SD, matching the

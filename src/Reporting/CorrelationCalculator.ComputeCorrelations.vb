@@ -274,13 +274,13 @@ Partial Friend NotInheritable Class CorrelationCalculator
                 With Axes(ScaleX).Cells(SymbolSize)
                     'Get the weighted N and weighted H for the variable level. We want to pass the Count var.
                     'This is different from the mydata N, and weighted includes the weights.
-                    Call ProgressReporter.WeightedStats(.Count, .AllValues, .Weights, .TotalN, .TotalX, .TotalW, .TotalH)
-                    Call ProgressReporter.WeightedStats(.CountA, .ValuesA, .WeightsA, .NA, .XA, .WA, .HA)
+                    Call ProgressReporter.TabulateValues(.Count, .AllValues, .Weights, .TotalN, .TotalX, .TotalW, .TotalH)
+                    Call ProgressReporter.TabulateValues(.CountA, .ValuesA, .WeightsA, .NA, .XA, .WA, .HA)
 
 
                     'Get the weighted N and weighted H for the spotty variable level. We want to pass the Count var.
                     'This is different from the mydata N, and weighted includes the weights.
-                    Call ProgressReporter.WeightedStats(.CountB, .ValuesB, .WeightsB, .NB, .XB, .WB, .HB)
+                    Call ProgressReporter.TabulateValues(.CountB, .ValuesB, .WeightsB, .NB, .XB, .WB, .HB)
 
 
                     'get the means square means and variance for the variable level

@@ -269,9 +269,9 @@ Namespace Reporting
                     With _rulerItems(_initialRow).Records(_precision)
                         ' Each summary also yields the sorted values and frequencies that the
                         ' moment calls below read, so it must run first.
-                        ProgressReporter.ComputeSummary(.Count, .AllValues, .Freqs, .AllSortedCount, .AllSortedValues, .AllSortedFreqs, .AllSummary)
-                        ProgressReporter.ComputeSummary(.CountX, .ValuesX, .FreqsX, .XSortedCount, .XSortedValues, .XSortedFreqs, .XSummary)
-                        ProgressReporter.ComputeSummary(.CountY, .ValuesY, .FreqsY, .YSortedCount, .YSortedValues, .YSortedFreqs, .YSummary)
+                        ProgressReporter.TabulateValues(.Count, .AllValues, .Freqs, .AllSortedCount, .AllSortedValues, .AllSortedFreqs, .AllSummary)
+                        ProgressReporter.TabulateValues(.CountX, .ValuesX, .FreqsX, .XSortedCount, .XSortedValues, .XSortedFreqs, .XSummary)
+                        ProgressReporter.TabulateValues(.CountY, .ValuesY, .FreqsY, .YSortedCount, .YSortedValues, .YSortedFreqs, .YSummary)
 
                         ' StdDev divides by _scaleY - 1; for example, _xValues(2) = 8 with _scaleY
                         ' = 5 gives Sqrt(8 / 4) = 1.414. With _scaleY of 1 or less it is set to 0

@@ -417,7 +417,7 @@ Namespace Reporting
                 Next row4
                 ' ScaleWidth takes an Integer, so the measured width is rounded by CInt before
                 ' scaling.
-                widths(col3) = ProgressReporter.RoundValue(ProgressReporter.ScaleWidth(CInt(widths(col3))))
+                widths(col3) = ProgressReporter.InchesToTwips(ProgressReporter.PixelsToInches(CInt(widths(col3))))
             Next col3
 
             Finally
@@ -546,7 +546,7 @@ Namespace Reporting
 
         Public Function GetRoundedFontSize(ByVal halfCharacter As Boolean) As Single
 
-            GetRoundedFontSize = ProgressReporter.RoundValue(GetFontSize(halfCharacter))
+            GetRoundedFontSize = ProgressReporter.InchesToTwips(GetFontSize(halfCharacter))
 
         End Function
 
@@ -902,7 +902,7 @@ Restart:
                 count = StringSplitter.SplitItems(source.CustomColumnWidthText, widthTexts)
                 ReDim extra.CustomColumnWidths(count)
                 For k2 = 1 To count
-                    extra.CustomColumnWidths(k2) = ProgressReporter.RoundValue(Math.Abs(MathHelper.ReadDouble(widthTexts(k2))))
+                    extra.CustomColumnWidths(k2) = ProgressReporter.InchesToTwips(Math.Abs(MathHelper.ReadDouble(widthTexts(k2))))
                 Next k2
             End If
 

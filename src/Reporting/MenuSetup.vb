@@ -295,7 +295,7 @@ Module MenuSetup
             Case AppContext.ActiveDocument.MainWindow.Menu_Window_Spreadsheet.Name
 
                 With AppContext.ActiveDocument
-                    Call ProgressReporter.PrepareForm(.GridWindow)
+                    Call ProgressReporter.DisplayForm(.GridWindow)
                 End With
                 Exit Sub
 
@@ -310,7 +310,7 @@ Module MenuSetup
                 ' matches, nothing opens.
                 For i = 1 To ReportSettings.SavedOutputs.Length - 1
                     If ReportSettings.SavedOutputs(i).Text = CType(d, ToolStripMenuItem).Text Then
-                        Call ProgressReporter.PrepareForm(ReportSettings.SavedOutputs(i))
+                        Call ProgressReporter.DisplayForm(ReportSettings.SavedOutputs(i))
                         Exit Sub
                     End If
                 Next
@@ -398,7 +398,7 @@ Module MenuSetup
                     With AppContext.ActiveDocument.GettingStartedWindow
                         ._ownerForm = FindOwnerForm(CType(d, ToolStripMenuItem))
                         With AppContext.ActiveDocument
-                            Call ProgressReporter.PrepareForm(.GettingStartedWindow)
+                            Call ProgressReporter.DisplayForm(.GettingStartedWindow)
                         End With
 
                     End With
@@ -630,7 +630,7 @@ Module MenuSetup
     ''' </summary>
     Public Sub ShowPassForm()
         With AppContext.ActiveDocument
-            Call ProgressReporter.PrepareForm(.PassWindow)
+            Call ProgressReporter.DisplayForm(.PassWindow)
         End With
     End Sub
 

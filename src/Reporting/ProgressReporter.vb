@@ -25,13 +25,6 @@ Module ProgressReporter
     End Sub
 
     ''' <summary>
-    ''' Called every few rows of a long read; pumps the messages as DoEvents does.
-    ''' </summary>
-    Public Sub Reset()
-        Application.DoEvents()
-    End Sub
-
-    ''' <summary>
     ''' Shows a procedure's window, restored and in front.
     ''' </summary>
     Public Sub DisplayForm(ByVal frm As Form)
@@ -40,13 +33,6 @@ Module ProgressReporter
         RestoreWindow(frm)
         frm.BringToFront()
         frm.Activate()
-    End Sub
-
-    ''' <summary>
-    ''' Brings one of the program's windows forward from the Window menu.
-    ''' </summary>
-    Public Sub PrepareForm(ByVal frm As Form)
-        DisplayForm(frm)
     End Sub
 
     Public Sub RestoreWindow(ByVal frm As Form)
@@ -83,13 +69,6 @@ Module ProgressReporter
     End Sub
 
     ''' <summary>
-    ''' Places a help window over the form it was opened from.
-    ''' </summary>
-    Public Sub ReSizeForm(ByVal kind As DialogKind, ByVal owner As Form, ByVal frm As Form)
-        PositionDialog(kind, owner, frm)
-    End Sub
-
-    ''' <summary>
     ''' Places an information window over the previous form, as a tooltip-like box.
     ''' </summary>
     Public Sub ChangeFrmToTT(ByVal kind As DialogKind, ByVal previous As Form, ByVal frm As Form)
@@ -100,13 +79,9 @@ Module ProgressReporter
     ''' <summary>
     ''' Places the options dialog over owner and opens it on page optionType.
     ''' </summary>
-    Public Sub Initialize(ByRef optionType As Integer, ByVal owner As Form, ByVal dialog As Form)
+    Public Sub PlaceOptionsDialog(ByRef optionType As Integer, ByVal owner As Form, ByVal dialog As Form)
         PositionDialog(DialogKind.CenterOwner, owner, dialog)
         SelectPage(dialog, optionType)
-    End Sub
-
-    Public Sub LoadFormControls(ByRef response As Integer, ByVal owner As Form, ByVal dialog As Form)
-        Initialize(response, owner, dialog)
     End Sub
 
     ''' <summary>
@@ -242,10 +217,6 @@ Module ProgressReporter
         Return Space(width - Len(text)) & text
     End Function
 
-    Public Function FormatDigits(ByVal text As String, ByVal width As Integer) As String
-        Return AddSpaces(text, width)
-    End Function
-
     ''' <summary>
     ''' Pads or cuts text to exactly width characters, so the columns after it line up.
     ''' </summary>
@@ -333,24 +304,10 @@ Module ProgressReporter
     End Function
 
     ''' <summary>
-    ''' A picture's pixel size in inches, the unit of the page sizes it is fitted to.
-    ''' </summary>
-    Public Function mh(ByVal pixels As Integer) As Double
-        Return PixelsToInches(pixels)
-    End Function
-
-    ''' <summary>
     ''' A line height in pixels as inches, so 1 / ToLineUnits gives lines per inch.
     ''' </summary>
     Public Function ToLineUnits(ByVal pixels As Integer) As Double
         Return pixels / ScreenDpiY()
-    End Function
-
-    ''' <summary>
-    ''' A measured column width in pixels as inches.
-    ''' </summary>
-    Public Function ScaleWidth(ByVal pixels As Integer) As Double
-        Return PixelsToInches(pixels)
     End Function
 
     Public Function TwipsToPixelsX(ByVal twips As Integer) As Double
@@ -364,12 +321,8 @@ Module ProgressReporter
     ''' <summary>
     ''' A width in inches as whole twips (1440 to the inch), the unit of the report's tab stops.
     ''' </summary>
-    Public Function RoundValue(ByVal value As Double) As Single
+    Public Function InchesToTwips(ByVal value As Double) As Single
         Return CSng(Math.Round(value * 1440))
-    End Function
-
-    Public Function ConvertWidth(ByVal value As Double) As Single
-        Return RoundValue(value)
     End Function
 
 #End Region
@@ -468,23 +421,13 @@ Module ProgressReporter
         ReDim Preserve distinct(n), freqs(n), cumulative(n)
     End Sub
 
-    Public Sub ComputeDescriptives(ByVal count As Integer, ByVal values() As Double, ByVal freqs() As Double, ByRef n As Integer,
+    Public Sub TabulateValues(ByVal count As Integer, ByVal values() As Double, ByVal freqs() As Double, ByRef n As Integer,
                                    ByRef sorted() As Double, ByRef sortedFreqs() As Double, ByRef cumulative() As Double)
         Tabulate(count, values, freqs, n, sorted, sortedFreqs, cumulative)
     End Sub
 
-    Public Sub ComputeSummary(ByVal count As Integer, ByVal values() As Double, ByVal freqs() As Double, ByRef n As Integer,
-                              ByRef sorted() As Double, ByRef sortedFreqs() As Double, ByRef cumulative() As Double)
-        Tabulate(count, values, freqs, n, sorted, sortedFreqs, cumulative)
-    End Sub
-
-    Public Sub WeightedStats(ByVal count As Integer, ByVal values() As Double, ByVal weights() As Double, ByRef n As Integer,
-                             ByRef sorted() As Double, ByRef sortedWeights() As Double, ByRef cumulative() As Double)
-        Tabulate(count, values, weights, n, sorted, sortedWeights, cumulative)
-    End Sub
-
     ''' <summary>
-    ''' As ComputeDescriptives, with the total weight in place of the running totals.
+    ''' As TabulateValues, with the total weight in place of the running totals.
     ''' </summary>
     Public Sub TabulateWithTotal(ByVal count As Integer, ByVal values() As Double, ByVal weights() As Double, ByRef n As Integer,
                                                  ByRef distinct() As Double, ByRef freqs() As Double, ByRef total As Double)
