@@ -40,10 +40,6 @@ Partial Module FileApi
         Return ToFileName(path)
     End Function
 
-    Function ToAnsiPath(ByVal path As String) As String
-        Return ToFileName(path)
-    End Function
-
     Function cPrepareFileName(ByVal path As String) As String
         Return ToFileName(path)
     End Function
@@ -75,10 +71,6 @@ Partial Module FileApi
         Return ImportEngine.Engine.CreateHandle()
     End Function
 
-    Function cTxOpenCommand() As Integer
-        Return ImportEngine.Engine.CreateHandle()
-    End Function
-
     Sub FreeHandle(ByVal handle As Integer)
         ImportEngine.Engine.FreeHandle(handle)
     End Sub
@@ -87,23 +79,11 @@ Partial Module FileApi
         ImportEngine.Engine.FreeHandle(handle)
     End Sub
 
-    Sub cCloseCommand(ByVal handle As Integer)
-        ImportEngine.Engine.FreeHandle(handle)
-    End Sub
-
     Function OpenFile(ByVal handle As Integer, ByVal kind As Integer, ByVal path As String) As Integer
         Return ImportEngine.Engine.OpenFile(handle, kind, path)
     End Function
 
-    Function cTxBeginSelect(ByVal handle As Integer, ByVal kind As Integer, ByVal path As String) As Integer
-        Return ImportEngine.Engine.OpenFile(handle, kind, path)
-    End Function
-
     Function CloseFile(ByVal handle As Integer) As Integer
-        Return ImportEngine.Engine.CloseFile(handle)
-    End Function
-
-    Function cTxEndSelect(ByVal handle As Integer) As Integer
         Return ImportEngine.Engine.CloseFile(handle)
     End Function
 
@@ -232,10 +212,6 @@ Partial Module FileApi
 
     ''' <summary>The handle of a column is its 0-based index.</summary>
     Function GetVariableHandle(ByVal handle As Integer, ByVal column As Integer, ByVal mode As Integer) As Integer
-        Return column
-    End Function
-
-    Function cGetCellRowInfo(ByVal handle As Integer, ByVal column As Integer, ByVal mode As Integer) As Integer
         Return column
     End Function
 

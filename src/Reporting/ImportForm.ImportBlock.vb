@@ -32,7 +32,7 @@ Partial Friend NotInheritable Class ImportForm
 			handleCreated = 1
 			
 			fileOpened = 0
-			openError = FileApi.OpenFile(hFile, 7, FileApi.ToAnsiPath(s_file))
+			openError = FileApi.OpenFile(hFile, 7, FileApi.ToFileName(s_file))
 			If openError <> 0 Then
 				System.Windows.Forms.Cursor.Current = Cursors.Default
 				If preview Then

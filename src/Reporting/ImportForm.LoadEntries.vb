@@ -17,13 +17,13 @@ Partial Friend NotInheritable Class ImportForm
 
 		Try
 			cend = 0
-			cfilenum = FileApi.cTxOpenCommand()
+			cfilenum = FileApi.CreateHandle()
 			cend = 1
 
 			ShowStatus(_progressText & StringTable.GetString(477241))
 			cretval = 0
 
-			If FileApi.cTxBeginSelect(cfilenum, CInt(SourceFile.Type), FileApi.cPrepareFileName(_filePath)) = -1 Then
+			If FileApi.OpenFile(cfilenum, CInt(SourceFile.Type), FileApi.cPrepareFileName(_filePath)) = -1 Then
 				Dim cmess As String = Space(255)
 				creturncode = FileApi.cGetEngineMessage(cfilenum, cmess)
 				cmess = StringSplitter.cEvalGeneralEngineReturnMessage(cmess)
@@ -64,7 +64,7 @@ Partial Friend NotInheritable Class ImportForm
 					If i Mod 20 = 0 Then ShowStatus(_progressText & StringTable.GetString(477282) & CStr(i))
 
 					cindex = i - 1
-					creturncode = FileApi.cGetCellRowInfo(cfilenum, cindex, 1)
+					creturncode = FileApi.GetVariableHandle(cfilenum, cindex, 1)
 
 					' A fresh buffer for each read keeps bytes from an earlier, longer value out.
 					ReDim dr(255)
@@ -111,7 +111,7 @@ Partial Friend NotInheritable Class ImportForm
 		' Cleanup runs after the Try even on an exception or Exit Try; cretval and cend make sure
 		' the select is ended only if it began and the command is closed only if it opened.
 		If cretval = 1 Then
-			If FileApi.cTxEndSelect(cfilenum) = -1 Then
+			If FileApi.CloseFile(cfilenum) = -1 Then
 				HasError = True
 				Cursor.Current = Cursors.Default
 				MsgBox(ReportSettings.MessageTexts(485))
@@ -119,7 +119,7 @@ Partial Friend NotInheritable Class ImportForm
 		End If
 
 		If cend = 1 Then
-			FileApi.cCloseCommand(cfilenum)
+			FileApi.FreeHandle(cfilenum)
 			cend = 0
 		End If
 
