@@ -314,7 +314,7 @@ Partial Module BoxPlotRendering
     ''' <summary>The pen of a group's line style; black when the set has none.</summary>
     Private Function LinePenOf(ByVal lines As ScatterPlots.LineGroupsStructure, ByVal group As Integer) As Pen
         If lines.Group Is Nothing Then Return New Pen(Color.Black, 1)
-        Return PlotShapeDrawer.LinePen(PlotShapeDrawer.SetActiveSliceBorder(group, lines), RectangleF.Empty)
+        Return PlotShapeDrawer.LinePen(PlotShapeDrawer.GroupLine(group, lines), RectangleF.Empty)
     End Function
 
     ''' <summary>The brush of a group's fill over bounds; light gray when the set has none.</summary>

@@ -334,7 +334,7 @@ Partial Module BoxPlotRendering
 
                                 AxisUtil.PrintText(thisLazy, maxTWidth, EntryHeight, tempTextLeft, TextTop, 1, g)
 
-                                Call PlotShapeDrawer.SymCenterX(ExtraSym, Sx, Sy, g)
+                                Call PlotShapeDrawer.PlotSymbol(ExtraSym, Sx, Sy, g)
 
                             End With
                     End Select
@@ -725,10 +725,10 @@ Partial Module BoxPlotRendering
 										' The two swatches are placed one radius above and one
 										' radius below the symbol centre. Both use
 										' ExtraSym.Radius, which is equal to DupExtraSym's.
-										Call PlotShapeDrawer.SymCenterX(ExtraSym, SX_Center, SY_Center - ExtraSym.Radius, g)
-										Call PlotShapeDrawer.SymCenterX(DupExtraSym, SX_Center, SY_Center + ExtraSym.Radius, g)
+										Call PlotShapeDrawer.PlotSymbol(ExtraSym, SX_Center, SY_Center - ExtraSym.Radius, g)
+										Call PlotShapeDrawer.PlotSymbol(DupExtraSym, SX_Center, SY_Center + ExtraSym.Radius, g)
 									Else
-										Call PlotShapeDrawer.SymCenterX(ExtraSym, SX_Center, SY_Center, g)
+										Call PlotShapeDrawer.PlotSymbol(ExtraSym, SX_Center, SY_Center, g)
 										
 									End If
 								End If

@@ -54,14 +54,14 @@ Module LineStyles
     ''' fills of the boxes it joins.
     ''' </summary>
     Function GetLineInfoBoxPlotFP(ByVal group As Integer, ByVal lines As ScatterPlots.LineGroupsStructure, ByVal fills As ScatterPlots.FillGroupsStructure) As ScatterPlots.LineStructure
-        Dim line As ScatterPlots.LineStructure = PlotShapeDrawer.SetActiveSliceBorder(group, lines)
+        Dim line As ScatterPlots.LineStructure = PlotShapeDrawer.GroupLine(group, lines)
         If lines.FormatSource = FENBEFEN.Enums._ObjectFormatSource.Group AndAlso fills.Group IsNot Nothing Then line.Fill = PlotShapeDrawer.ExtractFillGroup(group, fills).Fill
         Return line
     End Function
 
     ''' <summary>The same, with the color taken from the symbols the line joins.</summary>
     Function GetLineInfoBoxPlotFP(ByVal group As Integer, ByVal lines As ScatterPlots.LineGroupsStructure, ByVal symbols As ScatterPlots.SymbolGroupsStructure) As ScatterPlots.LineStructure
-        Dim line As ScatterPlots.LineStructure = PlotShapeDrawer.SetActiveSliceBorder(group, lines)
+        Dim line As ScatterPlots.LineStructure = PlotShapeDrawer.GroupLine(group, lines)
         If lines.FormatSource = FENBEFEN.Enums._ObjectFormatSource.Group AndAlso symbols.Group IsNot Nothing Then line.Fill = GetSymInfoBoxPlot(group, symbols).Fill
         Return line
     End Function

@@ -131,12 +131,12 @@ Module PieChartRenderer
 
         '-------------------Set Up Slice Style-------------------
         If Chart.PD.ShowSliceFill Then
-            Fill = PlotShapeDrawer.SetActiveSliceFill(SliceNum, Chart.SliceFill)
+            Fill = PlotShapeDrawer.ExtractFillGroup(SliceNum, Chart.SliceFill)
             Fill.Fill.IsColorBar = False
         End If
 
         If Chart.PD.ShowSliceBorder Then
-            Border = PlotShapeDrawer.SetActiveSliceBorder(SliceNum, Chart.SliceBorder.Line)
+            Border = PlotShapeDrawer.GroupLine(SliceNum, Chart.SliceBorder.Line)
             Border.Fill.IsColorBar = False
         End If
 

@@ -37,22 +37,14 @@ Module PlotShapeDrawer
         Return CType(fills.Group(StyleIndex(group, fills.FormatSource, fills.Group.Length)).Clone, ScatterPlots.FillFormatStructure)
     End Function
 
-    Function SetActiveSliceFill(ByVal group As Integer, ByVal fills As ScatterPlots.FillGroupsStructure) As ScatterPlots.FillFormatStructure
-        Return ExtractFillGroup(group, fills)
-    End Function
-
     Function GroupFill(ByVal group As Integer, ByVal fills As ScatterPlots.FillGroupsStructure) As ScatterPlots.FillFormatStructure
         Return ExtractFillGroup(group, fills)
     End Function
 
     ''' <summary>The line style of a group.</summary>
-    Function SetActiveSliceBorder(ByVal group As Integer, ByVal lines As ScatterPlots.LineGroupsStructure) As ScatterPlots.LineStructure
+    Function GroupLine(ByVal group As Integer, ByVal lines As ScatterPlots.LineGroupsStructure) As ScatterPlots.LineStructure
         If lines.Group Is Nothing Then Return Nothing
         Return CType(lines.Group(StyleIndex(group, lines.FormatSource, lines.Group.Length)).Clone, ScatterPlots.LineStructure)
-    End Function
-
-    Function GroupLine(ByVal group As Integer, ByVal lines As ScatterPlots.LineGroupsStructure) As ScatterPlots.LineStructure
-        Return SetActiveSliceBorder(group, lines)
     End Function
 
     ''' <summary>The symbol of a group.</summary>
@@ -130,7 +122,7 @@ Module PlotShapeDrawer
     Sub DrawLegendLine(ByVal kind As Integer, ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer, ByVal line As ScatterPlots.LineGroupsStructure, ByRef g As Graphics)
         If line.Group Is Nothing Then Exit Sub
         Dim bounds As New RectangleF(Math.Min(x1, x2), Math.Min(y1, y2), Math.Abs(x2 - x1), Math.Abs(y2 - y1))
-        Using pen As Pen = LinePen(SetActiveSliceBorder(line.Grp, line), bounds)
+        Using pen As Pen = LinePen(GroupLine(line.Grp, line), bounds)
             g.DrawLine(pen, x1, y1, x2, y2)
         End Using
     End Sub
@@ -306,10 +298,6 @@ Module PlotShapeDrawer
     End Function
 
     Sub PlotFill_DataSymbol(ByVal symbol As ScatterPlots.SymbolStructure, ByVal x As Single, ByVal y As Single, ByRef g As Graphics)
-        PlotSymbol(symbol, x, y, g)
-    End Sub
-
-    Sub SymCenterX(ByVal symbol As ScatterPlots.SymbolStructure, ByVal x As Single, ByVal y As Single, ByRef g As Graphics)
         PlotSymbol(symbol, x, y, g)
     End Sub
 
