@@ -14,7 +14,7 @@ Namespace Reporting
             ChartPanel = panel 'store pointer to results document
             FitArrayHelper.InitializeInput(_scatPlotInput) 'initialize local report variables
             ReportPrinter.InitializeRuler(_header.TitleRuler) 'create report title ruler
-            XbarLimitCalculator.LoadParameters(ChartParameters) 'retrieve values for parms
+            XbarLimitCalculator.ResetParameters(ChartParameters) 'retrieve values for parms
             ReDim _rawValues(6)
             Dim plotIndex As Integer = 1
             FitArrayHelper.InitializePlots(plotIndex, _scatterPlots)

@@ -25,10 +25,6 @@ Module XbarLimitCalculator
         ResetParameters(parameters)
     End Sub
 
-    Sub LoadParameters(ByRef parameters As ChartTypes.QCXbarParmsType)
-        ResetParameters(parameters)
-    End Sub
-
     Sub Initialize(ByRef parameters As ChartTypes.QCXbarParmsType)
         ResetParameters(parameters)
     End Sub
