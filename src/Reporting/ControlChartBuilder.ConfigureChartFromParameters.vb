@@ -529,7 +529,7 @@ Namespace Reporting
             ' The document is reset before rows and header are prepared, and both must be ready
             ' before BuildChart runs.
             ReportPrinter.ResetDocument(Document)
-            PrepareRows()
+            InitializeRulers()
             SetReportHeader()
 
             ' Pass 1 marker, read by BuildChart.

@@ -100,7 +100,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                End If
             End If
             If (_shearStepCount <> 0) Then
-               WriteSubgroupPlots()
+               WriteOutOfControlPoints()
             End If
          End If
       Next CurrentSubgroup

@@ -7,7 +7,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
     End Function
 
     ''' <summary>The rulers the report's tables use (slots 1 to 15), set after the document is reset.</summary>
-    Private Sub PrepareRows()
+    Private Sub InitializeRulers()
         ReportPrinter.SetStandardRulers(Rulers, 15)
     End Sub
 

@@ -498,7 +498,7 @@ ReadCurveOption:
 			NoteWriter.AppendText(OwnerPanel.RichTextBox_Notes, StringTable.GetString(809633))
 
 			If DefaultPointStyle.ListData <> 0 Then
-				WriteDataReport()
+				WriteCurvePlot()
 			End If
 
 			' SelectedIndex was zeroed above, so the settings block is written only if it was
@@ -514,7 +514,7 @@ ReadCurveOption:
 			End If
 			ReportPrinter.ReserveSectionSlots(0, LastColumn, SectionLists, SeriesNames)
 			OwnerPanel.WriteProcSettingsReport(1, HeaderStyle)
-			CreatePlots()
+			CloseSections()
 
 DoneLabel:
 			ReportPrinter.RefreshPageDisplay(True)

@@ -26,12 +26,12 @@ Partial Friend NotInheritable Class CorrelationCalculator
     End Sub
 
     ''' <summary>The ROC curves' plot, which the picture section after the report places.</summary>
-    Private Sub WriteDataReport()
+    Private Sub WriteCurvePlot()
         CrossProducts.WriteCurvePlot(DefaultPointStyle, Axes, GridCells, SelectedIndex, ColumnNames)
     End Sub
 
     ''' <summary>Closes the report's sections.</summary>
-    Private Sub CreatePlots()
+    Private Sub CloseSections()
         ReportPrinter.WriteSectionBreaks(HeaderStyle)
     End Sub
 

@@ -105,7 +105,7 @@ Namespace Reporting
                     End If
 
                     If _rPlotEnabled <> 0 Then
-                        WriteRPlotSection()
+                        WriteOutOfControlPoints()
                     End If
 
                 End If

@@ -205,7 +205,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
                 End If
 
                 If Span <> 0 Then
-                    SectionPlusPlot()
+                    WriteOutOfControlPoints()
                 End If
             End If
         Next _rowIndex
