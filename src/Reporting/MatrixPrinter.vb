@@ -415,7 +415,7 @@ Namespace Reporting
                         End If
                     End If
                 Next row4
-                ' ScaleWidth takes an Integer, so the measured width is rounded by CInt before
+                ' PixelsToInches takes an Integer, so the measured width is rounded by CInt before
                 ' scaling.
                 widths(col3) = ProgressReporter.InchesToTwips(ProgressReporter.PixelsToInches(CInt(widths(col3))))
             Next col3

@@ -393,7 +393,7 @@ Module MenuSetup
                      AppContext.ActiveDocument.MainWindow.Menu_Help_GettingStarted.Name, _
                      AppContext.ActiveDocument.PassWindow.Menu_Help_GettingStartedWindow.Name
 
-                    ' The owner form is set before PrepareForm runs. It is found by walking up
+                    ' The owner form is set before DisplayForm runs. It is found by walking up
                     ' from the clicked item, so it is the window whose menu was used.
                     With AppContext.ActiveDocument.GettingStartedWindow
                         ._ownerForm = FindOwnerForm(CType(d, ToolStripMenuItem))
