@@ -86,7 +86,7 @@ Partial Public NotInheritable Class PanelFrm
     Friend WithEvents TitleLabel As RENLEVO1.LabelNC
     Friend WithEvents ViewMenu As System.Windows.Forms.ToolStripMenuItem
 
-    Friend Function GetAboutMenu() As System.Windows.Forms.ToolStripMenuItem
+    Friend Function GetRunProcMenu() As System.Windows.Forms.ToolStripMenuItem
         Return Menu_Run_RunProc
     End Function
 
@@ -262,7 +262,7 @@ Partial Public NotInheritable Class PanelFrm
         Return HostPanel
     End Function
 
-    Friend Function GetLastMenuItem() As System.Windows.Forms.ToolStripMenuItem
+    Friend Function GetOptionsMenu() As System.Windows.Forms.ToolStripMenuItem
         Return Menu_File_Options
     End Function
 
@@ -318,7 +318,7 @@ Partial Public NotInheritable Class PanelFrm
         Return MenuItemO
     End Function
 
-    Friend Function GetMenuItemOne() As System.Windows.Forms.ToolStripMenuItem
+    Friend Function GetAbortMenu() As System.Windows.Forms.ToolStripMenuItem
         Return Menu_Run_Abort
     End Function
 
@@ -334,7 +334,7 @@ Partial Public NotInheritable Class PanelFrm
         Return MenuItemR
     End Function
 
-    Friend Function GetMenuItemTwo() As System.Windows.Forms.ToolStripMenuItem
+    Friend Function GetLoadExampleMenu() As System.Windows.Forms.ToolStripMenuItem
         Return Menu_File_LoadExample
     End Function
 
@@ -438,7 +438,7 @@ Partial Public NotInheritable Class PanelFrm
         Return ToolTip1
     End Function
 
-    Friend Function GetToolsMenu() As System.Windows.Forms.ToolStripMenuItem
+    Friend Function GetCloseMenu() As System.Windows.Forms.ToolStripMenuItem
         Return Menu_File_Close
     End Function
 
@@ -446,7 +446,7 @@ Partial Public NotInheritable Class PanelFrm
         Return ViewMenu
     End Function
 
-    Friend Function GetWindowMenu() As System.Windows.Forms.ToolStripMenuItem
+    Friend Function GetRunMenu() As System.Windows.Forms.ToolStripMenuItem
         Return Menu_Run
     End Function
 

@@ -42,8 +42,8 @@ Partial Public NotInheritable Class PanelFrm
                 GetButtonOrangeA2().Image = DpiScaler.ApplyOpacity(Icons.GuideMe_Small, 1, True)
                 GetGreenButton().BackColor = Color.Transparent
                 GetGreenButton().ForeColor = Color.White
-                GetAboutMenu().BackColor = menuColor
-                GetWindowMenu().BackColor = menuColor
+                GetRunProcMenu().BackColor = menuColor
+                GetRunMenu().BackColor = menuColor
                 GetButtonOrangeB2().Enabled = False
                 GetButtonOrangeC2().Enabled = False
                 Menu_Help_GuideMe_Start.Text = StringTable.GetString(341028)
@@ -101,8 +101,8 @@ Partial Public NotInheritable Class PanelFrm
         If _guideSession.HighlightMode = 1 Then
             GetButtonOrangeB2().Enabled = False
             GetGreenButton().ForeColor = Color.Yellow
-            GetAboutMenu().BackColor = _guideSession.ActiveMenuColor
-            GetWindowMenu().BackColor = _guideSession.ActiveMenuColor
+            GetRunProcMenu().BackColor = _guideSession.ActiveMenuColor
+            GetRunMenu().BackColor = _guideSession.ActiveMenuColor
             Dim bFocus As Boolean
             Menu_Help_GuideMe_Forward.Enabled = False
             bFocus = GetGreenButton().Focus()
@@ -114,8 +114,8 @@ Partial Public NotInheritable Class PanelFrm
             End If
         Else
             GetGreenButton().ForeColor = Color.White
-            GetAboutMenu().BackColor = menuColor
-            GetWindowMenu().BackColor = menuColor
+            GetRunProcMenu().BackColor = menuColor
+            GetRunMenu().BackColor = menuColor
             GetButtonOrangeB2().Enabled = True
             Menu_Help_GuideMe_Forward.Enabled = True
         End If

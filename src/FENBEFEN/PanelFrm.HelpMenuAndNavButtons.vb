@@ -25,7 +25,7 @@ Partial Public NotInheritable Class PanelFrm
             Case Menu_Help_GuideMe_Backward.Name
                 ApplyGuideCommand(StringTable.GetString(338987))
             Case Menu_Help_LoadExample.Name
-                GetMenuItemTwo().PerformClick()
+                GetLoadExampleMenu().PerformClick()
             Case Menu_Help_ThisProc.Name
                 HelpLauncher.ShowRecordHelp(ProcIdNum, HelpLauncher.DisplayMode.Plain)
             Case Menu_Help_Videos_ThisProcVideo.Name
@@ -223,9 +223,9 @@ Partial Public NotInheritable Class PanelFrm
         If UseDpiScaling = True Then
             Select Case CType(sender, Button).Name
                 Case GetGreenButton().Name
-                    GetAboutMenu().PerformClick()
+                    GetRunProcMenu().PerformClick()
                 Case GetRedButton().Name
-                    GetMenuItemOne().PerformClick()
+                    GetAbortMenu().PerformClick()
                 Case GetSaveButton().Name
                     GetEditMenu().PerformClick()
                 Case GetOpenButton().Name

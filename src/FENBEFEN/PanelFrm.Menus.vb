@@ -57,9 +57,9 @@ Partial Public NotInheritable Class PanelFrm
 
             For Each mnuitem In .MenuStrip1.Items
 
-                ' Items named like the window menu are skipped. Only the non-recursive branch
-                ' changes the window menu.
-                If mnuitem.Name <> GetWindowMenu().Name Then
+                ' Items named like the Run menu are skipped. Only the non-recursive branch
+                ' changes the Run menu.
+                If mnuitem.Name <> GetRunMenu().Name Then
                     mnuitem.Enabled = DoEnable
                 End If
 
@@ -70,13 +70,13 @@ Partial Public NotInheritable Class PanelFrm
                 pnl.GetRedButton().Visible = Not DoEnable
                 pnl.GetGreenButton().Enabled = DoEnable
                 pnl.GetRedButton().Enabled = Not DoEnable
-                pnl.GetAboutMenu().Visible = DoEnable
-                pnl.GetMenuItemOne().Visible = Not DoEnable
+                pnl.GetRunProcMenu().Visible = DoEnable
+                pnl.GetAbortMenu().Visible = Not DoEnable
                 pnl.GetAutoSaveSettingsMenu().Enabled = DoEnable
             Else
                 pnl.GetGreenButton().Enabled = DoEnable
                 pnl.GetRedButton().Enabled = DoEnable
-                pnl.GetWindowMenu().Enabled = DoEnable
+                pnl.GetRunMenu().Enabled = DoEnable
             End If
             pnl.GetButtonOrangeO().Enabled = DoEnable
             pnl.GetButtonOrangeN().Enabled = DoEnable
@@ -135,11 +135,11 @@ Partial Public NotInheritable Class PanelFrm
 
         AddHandler GetEditMenu().Click, AddressOf MenuItem_Click
         AddHandler GetViewMenu().Click, AddressOf MenuItem_Click
-        AddHandler GetMenuItemTwo().Click, AddressOf MenuItem_Click
-        AddHandler GetToolsMenu().Click, AddressOf MenuItem_Click
+        AddHandler GetLoadExampleMenu().Click, AddressOf MenuItem_Click
+        AddHandler GetCloseMenu().Click, AddressOf MenuItem_Click
         AddHandler GetHelpMenu().Click, AddressOf MenuItem_Click
         AddHandler GetMenuEntry08().Click, AddressOf MenuItem_Click
-        AddHandler GetLastMenuItem().Click, AddressOf MenuItem_Click
+        AddHandler GetOptionsMenu().Click, AddressOf MenuItem_Click
         AddHandler GetExitMenu().Click, AddressOf MenuItem_Click
 
         ' Index 0 is left empty and items use 1 to 20. The Else branch of MenuItem_Click finds
@@ -157,8 +157,8 @@ Partial Public NotInheritable Class PanelFrm
         ButtonMetrics.CollectPageNames(m, s, ProcIdNum)
         ButtonMetrics.PopulateButtons(m, s, ProcIdNum)
 
-        AddHandler GetAboutMenu().Click, AddressOf OnRunClick
-        AddHandler GetMenuItemOne().Click, AddressOf OnRunClick
+        AddHandler GetRunProcMenu().Click, AddressOf OnRunClick
+        AddHandler GetAbortMenu().Click, AddressOf OnRunClick
 
         AddHandler GetAutoSaveSettingsMenu().Click, AddressOf OnExecuteClick
         AddHandler Menu_File.DropDownOpening, AddressOf UpdateMenuChecks
@@ -166,7 +166,7 @@ Partial Public NotInheritable Class PanelFrm
 
         ' The run handler is on both items. SetEnabledState shows this one only while the window
         ' is disabled.
-        GetMenuItemOne().Visible = False
+        GetAbortMenu().Visible = False
 
         ReDim Me.MnuWindow(16)
         MenuSetup.InitializeMenus(Me)
@@ -236,9 +236,9 @@ Partial Public NotInheritable Class PanelFrm
                         Me.SaveNotes(tfilename)
                     End If
                 End With
-            Case GetToolsMenu().Name
+            Case GetCloseMenu().Name
                 Me.Close()
-            Case GetLastMenuItem().Name
+            Case GetOptionsMenu().Name
                 Application.DoEvents()
                 Response = 1
 
@@ -294,7 +294,7 @@ Partial Public NotInheritable Class PanelFrm
                 ReportSettings.ToolBarControl = Math.Abs(ReportSettings.ToolBarControl - 1)
                 DpiScaler.WriteIniText(DpiScaler.ConfigStore.WriteText, StringTable.GetString(46966), StringTable.GetString(249467), ReportSettings.ToolBarControl.ToString, True)
 
-            Case GetMenuItemTwo().Name
+            Case GetLoadExampleMenu().Name
                 RecallForm = New ExampleLoadFrm(ProcIdNum)
 
                 If RecallForm.ShowDialog() = DialogResult.OK Then

@@ -47,8 +47,8 @@ Partial Public NotInheritable Class PanelFrm
                 ' The guide and menu controls are restored to their normal look before the run
                 ' starts.
                 GetGreenButton().ForeColor = System.Drawing.Color.White
-                GetAboutMenu().BackColor = NoColor
-                GetWindowMenu().BackColor = NoColor
+                GetRunProcMenu().BackColor = NoColor
+                GetRunMenu().BackColor = NoColor
 
                 GetButtonOrangeA2().Text = Reporting.StringTable.GetString(328985)
                 GetButtonOrangeA2().Image = Reporting.DpiScaler.ApplyOpacity(Reporting.Icons.GuideMe, 1.0, True)

@@ -87,11 +87,11 @@ Public Class SpineTests
                                         modal.ForEach(Sub(f) f.Close())
                                     End Sub
             closer.Start()
-            panel.GetAboutMenu().PerformClick()
+            panel.GetRunProcMenu().PerformClick()
         End Using
         Assert.Equal(1, shown)
         Assert.Equal(0, ReportSettings.ProcedureRunState)
-        Assert.True(panel.GetAboutMenu().Enabled)
+        Assert.True(panel.GetRunProcMenu().Enabled)
         panel.Close()
     End Sub
 
