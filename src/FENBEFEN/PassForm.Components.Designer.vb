@@ -60,7 +60,7 @@ Partial Public NotInheritable Class PassForm
         Return AboutButton
     End Function
 
-    Friend Function GetAboutMenuItem() As System.Windows.Forms.ToolStripMenuItem
+    Friend Function GetIconsMenuItem() As System.Windows.Forms.ToolStripMenuItem
         Return Menu_View_Icons
     End Function
 
@@ -84,7 +84,7 @@ Partial Public NotInheritable Class PassForm
         Return FifthButton
     End Function
 
-    Friend Function GetFilesMenuItem() As System.Windows.Forms.ToolStripMenuItem
+    Friend Function GetListMenuItem() As System.Windows.Forms.ToolStripMenuItem
         Return Menu_View_List
     End Function
 
@@ -124,7 +124,7 @@ Partial Public NotInheritable Class PassForm
         Return SecondaryButton
     End Function
 
-    Friend Function GetSettingsMenuItem() As System.Windows.Forms.ToolStripMenuItem
+    Friend Function GetTilesMenuItem() As System.Windows.Forms.ToolStripMenuItem
         Return Menu_View_Tiles
     End Function
 

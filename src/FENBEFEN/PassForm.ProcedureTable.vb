@@ -338,9 +338,9 @@ JumpOut2: Next i
     End Sub
 
     Private Sub UncheckMenuItems()
-        GetFilesMenuItem().Checked = False
-        GetSettingsMenuItem().Checked = False
-        GetAboutMenuItem().Checked = False
+        GetListMenuItem().Checked = False
+        GetTilesMenuItem().Checked = False
+        GetIconsMenuItem().Checked = False
     End Sub
 
     ''' <summary>
