@@ -78,15 +78,6 @@ Partial Public Class GridForm
         Return DataSpread
     End Function
 
-    ''' <summary>The grid whose Skin other grids copy.</summary>
-    Friend Function SpreadSkin() As FpSpread
-        Return DataSpread
-    End Function
-
-    Friend Function GetCurrentRow() As FpSpread
-        Return DataSpread
-    End Function
-
     '---------------------------------------------------------------- the variable sheet and its grid
 
     Friend ReadOnly Property VariableInfoSheet As SheetView
@@ -105,12 +96,8 @@ Partial Public Class GridForm
         Return VariableSheetView
     End Function
 
-    Friend Function BuildCmd() As SheetView
-        Return VariableSheetView
-    End Function
-
     ''' <summary>The variable sheet turned on its side: one row per variable, one column per attribute.</summary>
-    Friend Function BuildCmd_Transposed() As SheetView
+    Friend Function GetTransposedSheet() As SheetView
         Return TransposedSheetView
     End Function
 
@@ -159,14 +146,6 @@ Partial Public Class GridForm
     End Sub
 
     Friend Sub EnsureColumnCapacity(ByVal count As Integer, ByVal stepSize As Integer)
-        EnsureColumnCount(count, stepSize)
-    End Sub
-
-    Friend Sub SetColumnCount(ByVal count As Integer, ByVal stepSize As Integer)
-        EnsureColumnCount(count, stepSize)
-    End Sub
-
-    Friend Sub SetMaxRows(ByVal count As Integer, ByVal stepSize As Integer)
         EnsureColumnCount(count, stepSize)
     End Sub
 

@@ -33,12 +33,6 @@ Partial Public Class GridForm
         End Get
     End Property
 
-    Friend ReadOnly Property GridState As ValueLabelStore
-        Get
-            Return _valueLabels
-        End Get
-    End Property
-
     Friend ReadOnly Property ValueLabelSets As ValueLabelStore
         Get
             Return _valueLabels

@@ -275,11 +275,11 @@ ParseError:
     If idx < 0 Then
 
       ' Both grids are kept in step, with the row and column swapped in the transposed grid.
-      AppContext.ActiveDocument.GetGridForm().BuildCmd().Cells(9, 0).ForeColor = DefaultColor
-      AppContext.ActiveDocument.GetGridForm().BuildCmd_Transposed().Cells(0, 9).ForeColor = DefaultColor
+      AppContext.ActiveDocument.GetGridForm().GetOutputSheet().Cells(9, 0).ForeColor = DefaultColor
+      AppContext.ActiveDocument.GetGridForm().GetTransposedSheet().Cells(0, 9).ForeColor = DefaultColor
 
-      AppContext.ActiveDocument.GetGridForm().BuildCmd().Cells(8, 0, 8, ReportSettings.ActiveSkin - 1).ForeColor = DefaultColor
-      AppContext.ActiveDocument.GetGridForm().BuildCmd_Transposed().Cells(0, 8, ReportSettings.ActiveSkin - 1, 8).ForeColor = DefaultColor
+      AppContext.ActiveDocument.GetGridForm().GetOutputSheet().Cells(8, 0, 8, ReportSettings.ActiveSkin - 1).ForeColor = DefaultColor
+      AppContext.ActiveDocument.GetGridForm().GetTransposedSheet().Cells(0, 8, ReportSettings.ActiveSkin - 1, 8).ForeColor = DefaultColor
 
     Else
 
@@ -295,13 +295,13 @@ ParseError:
       If idx > 0 Then
         ' A positive idx is a 1-based variable index, so variable 3 colors column 2 of row 8. An
         ' idx of 0 colors the statement cell at row 9, column 0.
-        AppContext.ActiveDocument.GetGridForm().BuildCmd().Cells(8, idx - 1).ForeColor = xSetColor
-        AppContext.ActiveDocument.GetGridForm().BuildCmd_Transposed().Cells(idx - 1, 8).ForeColor = xSetColor
+        AppContext.ActiveDocument.GetGridForm().GetOutputSheet().Cells(8, idx - 1).ForeColor = xSetColor
+        AppContext.ActiveDocument.GetGridForm().GetTransposedSheet().Cells(idx - 1, 8).ForeColor = xSetColor
 
       Else
 
-        AppContext.ActiveDocument.GetGridForm().BuildCmd().Cells(9, 0).ForeColor = xSetColor
-        AppContext.ActiveDocument.GetGridForm().BuildCmd_Transposed().Cells(0, 9).ForeColor = xSetColor
+        AppContext.ActiveDocument.GetGridForm().GetOutputSheet().Cells(9, 0).ForeColor = xSetColor
+        AppContext.ActiveDocument.GetGridForm().GetTransposedSheet().Cells(0, 9).ForeColor = xSetColor
 
       End If
 

@@ -18,7 +18,7 @@ Partial Friend NotInheritable Class ImportForm
                 ProgressReporter.DoEvents()
                 AppContext.ActiveDocument.GetDataWindow().GetGrid().SuspendLayout()
                 _reader.OpenFile(FileHelper.FileMode.Input, _filePath, False)
-                AppContext.ActiveDocument.GetDataWindow().SetColumnCount(_varCount, 256)
+                AppContext.ActiveDocument.GetDataWindow().EnsureColumnCount(_varCount, 256)
                 ' Skips VarNamesRow observations, header lines included. VarNamesRow = 2 with
                 ' LinesPerObs = 3 skips 6 lines, and 0 skips none.
                 For klc = 1 To SourceFile.VarNamesRow

@@ -105,7 +105,7 @@ Partial Friend NotInheritable Class ImportForm
 									SourceFile.ImportVar(j) = j
 								Next j
 							End If
-							AppContext.ActiveDocument.GetDataSheet().SetColumnCount(SourceFile.NumVarsToImport, 256)
+							AppContext.ActiveDocument.GetDataSheet().EnsureColumnCount(SourceFile.NumVarsToImport, 256)
 						ElseIf mode = 0 AndAlso _rowCount > _blockCount * 256 Then
 							Exit Do
 						End If

@@ -33,7 +33,7 @@ Partial Friend NotInheritable Class ImportForm
 						GoTo Exit_Renamed
 					End If
 
-					AppContext.ActiveDocument.GetGridForm().SetMaxRows(_varCount, 256)
+					AppContext.ActiveDocument.GetGridForm().EnsureColumnCount(_varCount, 256)
 					ShowStatus(_progressText & StringTable.GetString(476674))
 
 					' Rows is used from index 1.

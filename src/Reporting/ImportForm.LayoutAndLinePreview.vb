@@ -52,7 +52,7 @@ Partial Friend NotInheritable Class ImportForm
         cbo.Items = New String() {StringTable.GetString(24271), StringTable.GetString(45176), StringTable.GetString(472657)}
 
         'Customize the cell types
-        FPSPreview.Skin = AppContext.ActiveDocument.SpreadSheetHandler().SpreadSkin().Skin
+        FPSPreview.Skin = AppContext.ActiveDocument.SpreadSheetHandler().GetSpread().Skin
         With FPSPreview_Sheet1
             .DefaultStyle.Font = FPSPreview.Font
             .ColumnHeader.DefaultStyle.Renderer = _headerRenderer

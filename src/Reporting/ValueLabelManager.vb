@@ -12,13 +12,13 @@ Declare Function FindExecutable Lib "shell32.dll" Alias "FindExecutableA" (ByVal
         With AppContext.ActiveDocument.GetGridForm()
             ' Lists are 1-based, so after the ReDim index 0 stays unused and the new list sits at
             ' index NumValueLabelLists.
-            .GridState.NumValueLabelLists = .GridState.NumValueLabelLists + 1
-            ReDim Preserve .GridState.ValueLabelLists(.GridState.NumValueLabelLists)
+            .ValueLabels.NumValueLabelLists = .ValueLabels.NumValueLabelLists + 1
+            ReDim Preserve .ValueLabels.ValueLabelLists(.ValueLabels.NumValueLabelLists)
         End With
         ' Fetched only after the ReDim, because ReDim Preserve replaces the array and an earlier
         ' reference would point at the old one.
-        g = AppContext.ActiveDocument.GetGridForm().GridState.ValueLabelLists
-        i = AppContext.ActiveDocument.GetGridForm().GridState.NumValueLabelLists
+        g = AppContext.ActiveDocument.GetGridForm().ValueLabels.ValueLabelLists
+        i = AppContext.ActiveDocument.GetGridForm().ValueLabels.NumValueLabelLists
         If d <> "" Then
             g(i).Name = d
         Else
@@ -33,9 +33,9 @@ Declare Function FindExecutable Lib "shell32.dll" Alias "FindExecutableA" (ByVal
     Function IsLabelNameUnique(ByVal d As String, Optional ByVal e As Integer = 0) As Boolean
         Dim g As Integer
         With AppContext.ActiveDocument.GetGridForm()
-            For g = 1 To .GridState.NumValueLabelLists
+            For g = 1 To .ValueLabels.NumValueLabelLists
                 If g <> e Then
-                    If UCase(.GridState.ValueLabelLists(g).Name) = UCase(d) Then
+                    If UCase(.ValueLabels.ValueLabelLists(g).Name) = UCase(d) Then
                         IsLabelNameUnique = False
                         Exit Function
                     End If
@@ -52,9 +52,9 @@ Declare Function FindExecutable Lib "shell32.dll" Alias "FindExecutableA" (ByVal
     Friend Function HasDuplicateLabelName(ByVal d As Integer, ByVal e As String) As Boolean
         Dim g As Integer
         With AppContext.ActiveDocument.GetGridForm()
-            For g = 1 To .GridState.NumValueLabelLists
+            For g = 1 To .ValueLabels.NumValueLabelLists
                 If g <> d Then
-                    If UCase(.GridState.ValueLabelLists(g).Name) = UCase(e) Then
+                    If UCase(.ValueLabels.ValueLabelLists(g).Name) = UCase(e) Then
                         HasDuplicateLabelName = True
                         Exit Function
                     End If
@@ -185,12 +185,12 @@ Declare Function FindExecutable Lib "shell32.dll" Alias "FindExecutableA" (ByVal
                 Next o
             Case ImportModels.ValueLabelSource.List
                 With AppContext.ActiveDocument.GetGridForm()
-                    For k = 1 To .GridState.NumValueLabelLists
-                        If UCase(m) = UCase(.GridState.ValueLabelLists(k).Name) Then
+                    For k = 1 To .ValueLabels.NumValueLabelLists
+                        If UCase(m) = UCase(.ValueLabels.ValueLabelLists(k).Name) Then
                             Dim u As Integer
-                            For u = 1 To .GridState.ValueLabelLists(k).NumValueLabels
-                                If DataTypeComparer.ValuesMatch(e.Var.DataType, x, .GridState.ValueLabelLists(k).Values(u)) Then
-                                    LookupValueLabel = .GridState.ValueLabelLists(k).Labels(u)
+                            For u = 1 To .ValueLabels.ValueLabelLists(k).NumValueLabels
+                                If DataTypeComparer.ValuesMatch(e.Var.DataType, x, .ValueLabels.ValueLabelLists(k).Values(u)) Then
+                                    LookupValueLabel = .ValueLabels.ValueLabelLists(k).Labels(u)
                                     Exit Function
                                 End If
                             Next u
