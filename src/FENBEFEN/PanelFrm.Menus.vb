@@ -89,24 +89,24 @@ Partial Public NotInheritable Class PanelFrm
 
             If recursive = True Then
                 ' Procedures 72, 137, 138, 144, 139 and 200 are switched through the active
-                ' document's menus, not through a component panel. Any other selected procedure
+                ' document's windows, not through a component panel. Any other selected procedure
                 ' except this one gets its panel switched.
                 For n = 1 To ReportSettings.ProcCount
                     If ReportSettings.Procs(n).Option_CompSelected <> 0 Then
                         If n <> ProcIdNum Then
                             Select Case n
                                 Case 72
-                                    AppContext.ActiveDocument.ScatterPlotMenu().Enabled = DoEnable
+                                    AppContext.ActiveDocument.ProbCalcFrm().Enabled = DoEnable
                                 Case 137
-                                    AppContext.ActiveDocument.ScatterPlotMatrixMenu().Enabled = DoEnable
+                                    AppContext.ActiveDocument.SigmaFrm().Enabled = DoEnable
                                 Case 138
-                                    AppContext.ActiveDocument.BoxPlotMenu().Enabled = DoEnable
+                                    AppContext.ActiveDocument.ChiSquareFrm().Enabled = DoEnable
                                 Case 144
-                                    AppContext.ActiveDocument.DotPlotMenu().Enabled = DoEnable
+                                    AppContext.ActiveDocument.OddsRatioFrm().Enabled = DoEnable
                                 Case 139
-                                    AppContext.ActiveDocument.HistogramMenu().Enabled = DoEnable
+                                    AppContext.ActiveDocument.SurviveFrm().Enabled = DoEnable
                                 Case 200
-                                    AppContext.ActiveDocument.StandAloneGraphMenu().Enabled = DoEnable
+                                    AppContext.ActiveDocument.MacroFrm().Enabled = DoEnable
                                 Case Else
                                     SetEnabledState(ReportSettings.ComponentPanels(n), DoEnable, False)
                             End Select

@@ -240,7 +240,7 @@ Partial Public Class PanelFrm
 		
 		Call ColumnWidthCalculator.ColumnsSCHW(Spreadsheet(WhichROC))
 		
-		Spreadsheet(WhichROC).Skin = AppContext.ActiveDocument.GetSkinTable().GetSpread().Skin
+		Spreadsheet(WhichROC).Skin = AppContext.ActiveDocument.GetGridForm().GetSpread().Skin
 		
 		Call ConfigureSheet(WhichROC, Spreadsheet(WhichROC).Sheets(0))
 		

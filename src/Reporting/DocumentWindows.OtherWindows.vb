@@ -191,10 +191,6 @@ Partial Friend NotInheritable Class DocumentWindows
         End Get
     End Property
 
-    Public Function ofrm() As FENBEFEN.HistogramFrm
-        Return My.Forms.HistogramFrm
-    End Function
-
     Public Function BoxPlotFrm() As FENBEFEN.BoxPlotFrm
         Return My.Forms.BoxPlotFrm
     End Function
@@ -226,27 +222,27 @@ Partial Friend NotInheritable Class DocumentWindows
     ' The windows of the fixed-form procedures (ProcIdNum 72, 137, 138, 139, 144, 200), which the
     ' procedure window switches on and off while it runs.
 
-    Public Function ScatterPlotMenu() As FENBEFEN.ProbCalcFrm
+    Public Function ProbCalcFrm() As FENBEFEN.ProbCalcFrm
         Return My.Forms.ProbCalcFrm
     End Function
 
-    Public Function ScatterPlotMatrixMenu() As FENBEFEN.SigmaFrm
+    Public Function SigmaFrm() As FENBEFEN.SigmaFrm
         Return My.Forms.SigmaFrm
     End Function
 
-    Public Function BoxPlotMenu() As FENBEFEN.ChiSquareFrm
+    Public Function ChiSquareFrm() As FENBEFEN.ChiSquareFrm
         Return My.Forms.ChiSquareFrm
     End Function
 
-    Public Function HistogramMenu() As FENBEFEN.SurviveFrm
+    Public Function SurviveFrm() As FENBEFEN.SurviveFrm
         Return My.Forms.SurviveFrm
     End Function
 
-    Public Function DotPlotMenu() As FENBEFEN.OddsRatioFrm
+    Public Function OddsRatioFrm() As FENBEFEN.OddsRatioFrm
         Return My.Forms.OddsRatioFrm
     End Function
 
-    Public Function StandAloneGraphMenu() As FENBEFEN.MacroFrm
+    Public Function MacroFrm() As FENBEFEN.MacroFrm
         Return My.Forms.MacroFrm
     End Function
 

@@ -102,10 +102,6 @@ Partial Friend NotInheritable Class DocumentWindows
         Return MainForm
     End Function
 
-    Public Function GetSkinTable() As FENBEFEN.GridForm
-        Return MainForm
-    End Function
-
     Public Function SpreadSheetHandler() As FENBEFEN.GridForm
         Return MainForm
     End Function

@@ -47,21 +47,21 @@ Module PlotRenderer
         ' The editor opens only when editing is asked for and the run is not in batch mode.
         ' Otherwise the data goes straight to CmdInitInitialize.
         If FreqSp.EditInteractive <> 0 And Not ReportSettings.IsBatchMode Then
-            AppContext.ActiveDocument.ofrm().InitMode = 1
-            objHistogram = AppContext.ActiveDocument.ofrm()
+            AppContext.ActiveDocument.HistogramFrm.InitMode = 1
+            objHistogram = AppContext.ActiveDocument.HistogramFrm
             objHistogram.ScatterBase.SPL = CType(FreqSp.Clone(), ScatterPlots.SpInParmsType)
             objHistogram.ScatterBase.SPL.GraphicsInitType = 2
             objHistogram.ScatterBase.InString = InString
             objHistogram.ScatterBase.XYData = DirectCast(XYData.Clone(), ScatterPlots.PlotArrayType())
 
-            Dim DR As System.Windows.Forms.DialogResult = AppContext.ActiveDocument.ofrm().ShowDialog()
+            Dim DR As System.Windows.Forms.DialogResult = AppContext.ActiveDocument.HistogramFrm.ShowDialog()
 
             ' InString is taken back from the form only when the dialog was not cancelled. On
             ' cancel the caller's InString passes on unchanged.
-            If Not (AppContext.ActiveDocument.ofrm().Cancel) Then
+            If Not (AppContext.ActiveDocument.HistogramFrm.Cancel) Then
                 InString = objHistogram.ScatterBase.InString
             End If
-            AppContext.ActiveDocument.ofrm().Dispose()
+            AppContext.ActiveDocument.HistogramFrm.Dispose()
         End If
 
         ' This runs on both paths, using the edited InString when the editor was used.

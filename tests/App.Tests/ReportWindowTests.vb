@@ -136,7 +136,7 @@ Public Class ReportWindowTests
         SetUpCorrelation(ReportSettings.PanelForms(56))
         window.textControl1.ResetContents()
         window.P_200_MacroHome.PerformClick()
-        Dim macro = AppContext.ActiveDocument.StandAloneGraphMenu()
+        Dim macro = AppContext.ActiveDocument.MacroFrm()
         Dim path As String = IO.Path.GetTempFileName()
         ' What Browse sets.
         ReportSettings.DocumentInfo.MacroFileName = path
