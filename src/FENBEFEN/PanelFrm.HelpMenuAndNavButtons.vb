@@ -35,13 +35,13 @@ Partial Public NotInheritable Class PanelFrm
         End Select
     End Sub
 
-    Private Sub OnFirstActionClick(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnToggleVisibilityClick(ByVal sender As Object, ByVal e As EventArgs)
         ToggleVisibility()
     End Sub
     Private Sub OnToggleOptionClick(ByVal sender As Object, ByVal e As EventArgs)
         ToggleOptionFlag()
     End Sub
-    Private Sub OnSecondActionClick(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnToggleCollapseClick(ByVal sender As Object, ByVal e As EventArgs)
         ToggleCollapse()
     End Sub
     Private Sub OnNoOpClick(ByVal sender As Object, ByVal e As EventArgs)
@@ -53,10 +53,10 @@ Partial Public NotInheritable Class PanelFrm
     ''' <summary>
     ''' MenuActive stays True from when the menu strip is activated until it is deactivated.
     ''' </summary>
-    Private Sub OnEnableFlagClick(ByVal sender As Object, ByVal e As EventArgs) Handles MenuStrip1.MenuActivate
+    Private Sub OnMenuStripActivate(ByVal sender As Object, ByVal e As EventArgs) Handles MenuStrip1.MenuActivate
         ToolTipHelper.MenuActive = True
     End Sub
-    Private Sub OnDisableFlagClick(ByVal sender As Object, ByVal e As EventArgs) Handles MenuStrip1.MenuDeactivate
+    Private Sub OnMenuStripDeactivate(ByVal sender As Object, ByVal e As EventArgs) Handles MenuStrip1.MenuDeactivate
         ToolTipHelper.MenuActive = False
     End Sub
 

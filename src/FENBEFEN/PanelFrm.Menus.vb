@@ -160,7 +160,7 @@ Partial Public NotInheritable Class PanelFrm
         AddHandler GetRunProcMenu().Click, AddressOf OnRunClick
         AddHandler GetAbortMenu().Click, AddressOf OnRunClick
 
-        AddHandler GetAutoSaveSettingsMenu().Click, AddressOf OnExecuteClick
+        AddHandler GetAutoSaveSettingsMenu().Click, AddressOf OnAutoSaveSettingsClick
         AddHandler Menu_File.DropDownOpening, AddressOf UpdateMenuChecks
         AddHandler GetMenuEntry14().Click, AddressOf OnToggleFlagClick
 
@@ -335,7 +335,7 @@ Partial Public NotInheritable Class PanelFrm
 
     End Sub
 
-    Private Sub OnExecuteClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnAutoSaveSettingsClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         ToggleAutoSave()
 
