@@ -143,7 +143,7 @@ Partial Public NotInheritable Class PassForm
         MainTopPnl.Refresh()
     End Sub
 
-    Private Sub HandlePanelResize(d As Object, e As EventArgs) Handles Me.Shown
+    Private Sub HandleShown(d As Object, e As EventArgs) Handles Me.Shown
         DpiScaler.PANELFitTextInTextBox(ContentPanel)
     End Sub
 
@@ -344,7 +344,7 @@ Partial Public NotInheritable Class PassForm
         TV1.CollapseAll()
     End Sub
 
-    Private Sub HandleReloadClick(d As Object, e As System.EventArgs)
+    Private Sub HandleTogglePanelClick(d As Object, e As System.EventArgs)
         TogglePanel()
     End Sub
 
