@@ -6,7 +6,6 @@ Partial Public NotInheritable Class OutputFrm
     Friend WithEvents ApplyButton As RENLEVO1.ButtonOrange
     Friend WithEvents AutoSaveTimer As System.Windows.Forms.Timer
     Friend WithEvents BackButton As RENLEVO1.ButtonOrange
-    Friend WithEvents BookmarkMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents BrowseButton As RENLEVO1.ButtonOrange
     Friend Shadows WithEvents CancelButton As RENLEVO1.ButtonOrange
     Friend WithEvents ClearButton As RENLEVO1.ButtonOrange
@@ -18,9 +17,6 @@ Partial Public NotInheritable Class OutputFrm
     Friend WithEvents EditContextMenu As System.Windows.Forms.ContextMenuStrip
     Friend WithEvents ExitButton As RENLEVO1.ButtonOrange
     Friend WithEvents ExitMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ExitMenuItem2 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ExportMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ExportMenuItem2 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents FitPageMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents FitWidthMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents FooterPanel2 As RENLEVO1.PanelNC
@@ -28,7 +24,6 @@ Partial Public NotInheritable Class OutputFrm
     Friend Shadows WithEvents HelpButton As RENLEVO1.ButtonOrange
     Friend WithEvents HelpMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents HintToolTip As RENLEVO1.ToolTipNC
-    Friend WithEvents ImportMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents LogoPictureBox As RENLEVO1.PictureBoxNC
     Friend WithEvents MainPanel As RENLEVO1.PanelNC
     Friend WithEvents NavigationPanel As RENLEVO1.PanelNC
@@ -36,13 +31,10 @@ Partial Public NotInheritable Class OutputFrm
     Friend WithEvents NextButton As RENLEVO1.ButtonOrange
     Friend WithEvents OkButton As RENLEVO1.ButtonOrange
     Friend WithEvents OpenInNewWindowMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents OpenMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents OutputHelpButton As RENLEVO1.ButtonOrange
     Friend WithEvents PageContextMenu As System.Windows.Forms.ContextMenuStrip
     Friend WithEvents PasteMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents PreviewButton As RENLEVO1.ButtonOrange
-    Friend WithEvents PrintMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents PrintPreviewMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents PurchaseButton As RENLEVO1.ButtonOrange
     Friend WithEvents RefreshButton As RENLEVO1.ButtonOrange
     Friend WithEvents RefreshTimer As System.Windows.Forms.Timer
@@ -50,7 +42,6 @@ Partial Public NotInheritable Class OutputFrm
     Friend WithEvents ResetButton As RENLEVO1.ButtonOrange
     Friend WithEvents RulerBar As TXTextControl.RulerBar
     Friend WithEvents RulerPanel As RENLEVO1.PanelNC
-    Friend WithEvents SaveMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents SearchPanel As RENLEVO1.PanelNC
     Friend WithEvents SettingsButton As RENLEVO1.ButtonOrange
     Friend WithEvents ShortcutButton As RENLEVO1.ButtonOrange
@@ -68,27 +59,18 @@ Partial Public NotInheritable Class OutputFrm
     Friend WithEvents ZoomMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ZoomTrackBar As System.Windows.Forms.TrackBar
     Friend WithEvents Button As RENLEVO1.ButtonOrange
-    Friend WithEvents FifthMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents FirstButton As RENLEVO1.ButtonOrange
-    Friend WithEvents FirstMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents FirstPanel As RENLEVO1.PanelNC
     ''' <summary>The panel under the report text, docked to fill behind it when the report is reset.</summary>
     Friend WithEvents SecondPanel As RENLEVO1.PanelNC
     Public WithEvents Menu_Help_ReleaseNotes As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents FourthMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents FourthPanel As RENLEVO1.PanelNC
     Friend WithEvents MenuItem104 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItem113 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents MenuItem121 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItem122 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItem132 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItem145 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItem156 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents MenuItem163 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents MenuItem175 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents MenuItem211 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents MenuItem35 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents MenuItem47 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItem57 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItem69 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItem72 As System.Windows.Forms.ToolStripMenuItem
@@ -98,9 +80,7 @@ Partial Public NotInheritable Class OutputFrm
     Friend WithEvents SecondMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents Separator73 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents Separator8 As System.Windows.Forms.ToolStripSeparator
-    Friend WithEvents SixthMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ThirdLabel As RENLEVO1.LabelNC
-    Friend WithEvents ThirdMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents WindowMenuItemOne As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents WindowSeparatorFour As System.Windows.Forms.ToolStripSeparator
 
@@ -109,7 +89,7 @@ Partial Public NotInheritable Class OutputFrm
     End Function
 
     Friend Function GetFifthMenuItem() As System.Windows.Forms.ToolStripMenuItem
-        Return FifthMenuItem
+        Return Menu_File_OutputToGallery
     End Function
 
     Friend Function GetFirstButton() As RENLEVO1.ButtonOrange
@@ -117,7 +97,7 @@ Partial Public NotInheritable Class OutputFrm
     End Function
 
     Friend Function GetFirstMenuItem() As System.Windows.Forms.ToolStripMenuItem
-        Return FirstMenuItem
+        Return Menu_View_FittoWidthHeight
     End Function
 
     Friend Function GetFirstPanel() As RENLEVO1.PanelNC
@@ -138,7 +118,7 @@ Partial Public NotInheritable Class OutputFrm
     End Function
 
     Friend Function GetFourthMenuItem() As System.Windows.Forms.ToolStripMenuItem
-        Return FourthMenuItem
+        Return Menu_View_CollapseTreeview
     End Function
 
     Friend Function GetFourthPanel() As RENLEVO1.PanelNC
@@ -154,7 +134,7 @@ Partial Public NotInheritable Class OutputFrm
     End Function
 
     Friend Function GetMenuItem121() As System.Windows.Forms.ToolStripMenuItem
-        Return MenuItem121
+        Return Menu_File_Clear
     End Function
 
     Friend Function GetMenuItem122() As System.Windows.Forms.ToolStripMenuItem
@@ -174,23 +154,23 @@ Partial Public NotInheritable Class OutputFrm
     End Function
 
     Friend Function GetMenuItem163() As System.Windows.Forms.ToolStripMenuItem
-        Return MenuItem163
+        Return Menu_File_PageSetup
     End Function
 
     Friend Function GetMenuItem175() As System.Windows.Forms.ToolStripMenuItem
-        Return MenuItem175
+        Return Menu_File_CreatePageBreaks
     End Function
 
     Friend Function GetMenuItem211() As System.Windows.Forms.ToolStripMenuItem
-        Return MenuItem211
+        Return Menu_File_CloseWindow
     End Function
 
     Friend Function GetMenuItem35() As System.Windows.Forms.ToolStripMenuItem
-        Return MenuItem35
+        Return Menu_Edit_Font
     End Function
 
     Friend Function GetMenuItem47() As System.Windows.Forms.ToolStripMenuItem
-        Return MenuItem47
+        Return Menu_File_NewWindow
     End Function
 
     Friend Function GetMenuItem57() As System.Windows.Forms.ToolStripMenuItem
@@ -234,7 +214,7 @@ Partial Public NotInheritable Class OutputFrm
     End Function
 
     Friend Function GetSixthMenuItem() As System.Windows.Forms.ToolStripMenuItem
-        Return SixthMenuItem
+        Return Menu_File_AutoAddToGallery
     End Function
 
     Friend Function GetThirdLabel() As RENLEVO1.LabelNC
@@ -242,7 +222,7 @@ Partial Public NotInheritable Class OutputFrm
     End Function
 
     Friend Function GetThirdMenuItem() As System.Windows.Forms.ToolStripMenuItem
-        Return ThirdMenuItem
+        Return Menu_View_ExpandTreeview
     End Function
 
     Friend Function GetWindowMenuItemOne() As System.Windows.Forms.ToolStripMenuItem
@@ -1695,48 +1675,12 @@ Partial Public NotInheritable Class OutputFrm
         Me.EditContextMenu = New System.Windows.Forms.ContextMenuStrip()
         Me.PageContextMenu = New System.Windows.Forms.ContextMenuStrip()
         ' The handlers' names for the menu items they serve.
-        Me.MenuItem121 = Me.Menu_File_Clear
-        Me.BookmarkMenuItem = Me.Menu_File_Open
-        Me.MenuItem47 = Me.Menu_File_NewWindow
         Me.OpenInNewWindowMenuItem = Me.Menu_File_OpenInNewWindow
-        Me.FifthMenuItem = Me.Menu_File_OutputToGallery
-        Me.SixthMenuItem = Me.Menu_File_AutoAddToGallery
         Me.SaveItem = Me.Menu_File_Save
-        Me.PrintItem = Me.Menu_File_SaveAs
-        Me.CopyItem = Me.Menu_File_Export
-        Me.ExitItem = Me.Menu_File_Print
-        Me.CloseItem = Me.Menu_File_PrintPreview
-        Me.MenuItem163 = Me.Menu_File_PageSetup
-        Me.MenuItem175 = Me.Menu_File_CreatePageBreaks
-        Me.OpenItem = Me.Menu_File_OutputOptions
-        Me.MenuItem211 = Me.Menu_File_CloseWindow
         Me.ExitMenuItem = Me.Menu_File_Exit
-        Me.ExportMenuItem2 = Me.Menu_File_Recent
         Me.UndoItem = Me.Menu_Edit_Undo
         Me.RedoItem = Me.Menu_Edit_Redo
         Me.CutItem = Me.Menu_Edit_Cut
-        Me.PasteItem = Me.Menu_Edit_Copy
-        Me.SelectAllItem = Me.Menu_Edit_Paste
-        Me.MenuItem35 = Me.Menu_Edit_Font
-        Me.FindItem = Me.Menu_Edit_Delete
-        Me.ReplaceItem = Me.Menu_Edit_SelectAll
-        Me.PrintPreviewMenuItem = Me.Menu_Edit_InsertBreak
-        Me.OptionsItem = Me.Menu_Edit_Find
-        Me.HelpItem = Me.Menu_Edit_Replace
-        Me.ExitMenuItem2 = Me.Menu_View_ToolBar
-        Me.UpdateItem = Me.Menu_View_StatusBar
-        Me.PrintMenuItem = Me.Menu_View_NavPane
-        Me.CheckItem = Me.Menu_View_HorizontalRuler
-        Me.AboutItem = Me.Menu_View_Normal
-        Me.ContactItem = Me.Menu_View_PageLayout
-        Me.SaveMenuItem = Me.Menu_View_Maintain
-        Me.OpenMenuItem = Me.Menu_View_FittoWidth
-        Me.FirstMenuItem = Me.Menu_View_FittoWidthHeight
-        Me.ExportMenuItem = Me.Menu_View_PrevPage
-        Me.ImportMenuItem = Me.Menu_View_NextPage
-        Me.ThirdMenuItem = Me.Menu_View_ExpandTreeview
-        Me.FourthMenuItem = Me.Menu_View_CollapseTreeview
-        Me.WindowMenu = Me.Menu_View_Zoom_25
         Me.Zoom50MenuItem = Me.Menu_View_Zoom_50
         Me.Zoom75MenuItem = Me.Menu_View_Zoom_75
         Me.Zoom100MenuItem = Me.Menu_View_Zoom_100

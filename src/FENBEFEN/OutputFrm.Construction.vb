@@ -23,35 +23,19 @@ Partial Public NotInheritable Class OutputFrm
     Friend WithEvents MainMenu As System.Windows.Forms.MenuStrip
     Friend WithEvents FileMenu As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents SaveItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents PrintItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents CopyItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents FileSeparator As System.Windows.Forms.ToolStripSeparator
-    Friend WithEvents OpenItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents CloseItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ExitItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ExitSeparator As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents EditMenu As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents UndoItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents RedoItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents EditSeparator As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents CutItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents PasteItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents SelectAllItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents SearchSeparator As System.Windows.Forms.ToolStripSeparator
-    Friend WithEvents FindItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ReplaceItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ReplaceSeparator As System.Windows.Forms.ToolStripSeparator
-    Friend WithEvents OptionsItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents HelpItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents HelpMenu As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents AboutItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ContactItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ContactSeparator As System.Windows.Forms.ToolStripSeparator
-    Friend WithEvents UpdateItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents CheckItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents CheckSeparator As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents ViewMenu As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents WindowMenu As System.Windows.Forms.ToolStripMenuItem
 
     ''Constructors & Destructors
 
@@ -62,7 +46,7 @@ Partial Public NotInheritable Class OutputFrm
 
 
         ''Set Defaults
-        _fileHandler.RecentFilesMenuItem = ExportMenuItem2
+        _fileHandler.RecentFilesMenuItem = Menu_File_Recent
         _pageNumber = pageNumber
         ' Binding the ruler to the text control makes it follow the editor's margins and tabs.
         textControl1.RulerBar = RulerBar

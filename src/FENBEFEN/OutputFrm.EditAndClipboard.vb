@@ -10,7 +10,7 @@ Partial Public NotInheritable Class OutputFrm
 
 #Region "Edit Menu Click Event Handlers"
 
-    Private Sub OnEditMenuClick(ByVal sender As Object, ByVal e As EventArgs) Handles UndoItem.Click, MenuItem69.Click, RedoItem.Click, MenuItem72.Click, MenuItem57.Click, SecondMenuItem.Click, CutItem.Click, CutMenuItem.Click, PasteItem.Click, CopyMenuItem.Click, SelectAllItem.Click, PasteMenuItem.Click, MenuItem35.Click, MenuItem87.Click, FindItem.Click, MenuItem92.Click, ReplaceItem.Click, MenuItem104.Click, PrintPreviewMenuItem.Click, MenuItem113.Click, OptionsItem.Click, MenuItem122.Click, HelpItem.Click, MenuItem132.Click
+    Private Sub OnEditMenuClick(ByVal sender As Object, ByVal e As EventArgs) Handles UndoItem.Click, MenuItem69.Click, RedoItem.Click, MenuItem72.Click, MenuItem57.Click, SecondMenuItem.Click, CutItem.Click, CutMenuItem.Click, Menu_Edit_Copy.Click, CopyMenuItem.Click, Menu_Edit_Paste.Click, PasteMenuItem.Click, Menu_Edit_Font.Click, MenuItem87.Click, Menu_Edit_Delete.Click, MenuItem92.Click, Menu_Edit_SelectAll.Click, MenuItem104.Click, Menu_Edit_InsertBreak.Click, MenuItem113.Click, Menu_Edit_Find.Click, MenuItem122.Click, Menu_Edit_Replace.Click, MenuItem132.Click
 
         ' Each case matches either of two menu items by Name, so item names must be unique across
         ' both menus.
@@ -29,28 +29,28 @@ Partial Public NotInheritable Class OutputFrm
             Case CutItem.Name, CutMenuItem.Name
                 Cut()
 
-            Case PasteItem.Name, CopyMenuItem.Name
+            Case Menu_Edit_Copy.Name, CopyMenuItem.Name
                 Copy()
 
-            Case SelectAllItem.Name, PasteMenuItem.Name
+            Case Menu_Edit_Paste.Name, PasteMenuItem.Name
                 Paste()
 
             Case GetMenuItem35().Name, GetMenuItem87().Name
                 Font()
 
-            Case FindItem.Name, GetMenuItem92().Name
+            Case Menu_Edit_Delete.Name, GetMenuItem92().Name
                 textControl1.Clear()
 
-            Case ReplaceItem.Name, GetMenuItem104().Name
+            Case Menu_Edit_SelectAll.Name, GetMenuItem104().Name
                 textControl1.SelectAll()
 
-            Case PrintPreviewMenuItem.Name, GetMenuItem113().Name
+            Case Menu_Edit_InsertBreak.Name, GetMenuItem113().Name
                 WritePageBreak()
 
-            Case OptionsItem.Name, GetMenuItem122().Name
+            Case Menu_Edit_Find.Name, GetMenuItem122().Name
                 Find()
 
-            Case HelpItem.Name, GetMenuItem132().Name
+            Case Menu_Edit_Replace.Name, GetMenuItem132().Name
                 textControl1.Replace()
 
         End Select ' S_

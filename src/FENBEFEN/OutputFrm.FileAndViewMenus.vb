@@ -13,7 +13,7 @@ Partial Public NotInheritable Class OutputFrm
 
 #Region " File Menu "
 
-    Private Sub OnFileMenuClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem121.Click, BookmarkMenuItem.Click, MenuItem47.Click, OpenInNewWindowMenuItem.Click, FifthMenuItem.Click, SixthMenuItem.Click, SaveItem.Click, PrintItem.Click, CopyItem.Click, ExitItem.Click, CloseItem.Click, MenuItem163.Click, MenuItem175.Click, OpenItem.Click, MenuItem211.Click, ExitMenuItem.Click
+    Private Sub OnFileMenuClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Menu_File_Clear.Click, Menu_File_Open.Click, Menu_File_NewWindow.Click, OpenInNewWindowMenuItem.Click, Menu_File_OutputToGallery.Click, Menu_File_AutoAddToGallery.Click, SaveItem.Click, Menu_File_SaveAs.Click, Menu_File_Export.Click, Menu_File_Print.Click, Menu_File_PrintPreview.Click, Menu_File_PageSetup.Click, Menu_File_CreatePageBreaks.Click, Menu_File_OutputOptions.Click, Menu_File_CloseWindow.Click, ExitMenuItem.Click
 
         ' Processes pending messages before the chosen command runs.
         System.Windows.Forms.Application.DoEvents()
@@ -23,7 +23,7 @@ Partial Public NotInheritable Class OutputFrm
             'File Menu
             Case GetMenuItem121().Name
                 Clear(False)
-            Case BookmarkMenuItem.Name
+            Case Menu_File_Open.Name
                 Dim opened As Boolean = FileOpen("", False)
                 UpdateSaveState()
                 Reporting.ReportSettings.DocumentInfo.LastOpenedFile = _fileHandler.DocumentFileName
@@ -45,14 +45,14 @@ Partial Public NotInheritable Class OutputFrm
             Case SaveItem.Name
                 FileSave()
                 UpdateSaveState()
-            Case PrintItem.Name
+            Case Menu_File_SaveAs.Name
                 FileSaveAs()
                 UpdateSaveState()
-            Case CopyItem.Name
+            Case Menu_File_Export.Name
                 FileExport()
-            Case ExitItem.Name
+            Case Menu_File_Print.Name
                 Print()
-            Case CloseItem.Name
+            Case Menu_File_PrintPreview.Name
                 PrintPreview()
             Case GetMenuItem163().Name
                 Dim dgrRes As System.Windows.Forms.DialogResult = textControl1.SectionFormatDialog(0)
@@ -63,7 +63,7 @@ Partial Public NotInheritable Class OutputFrm
                 Reporting.DpiScaler.SetRegistryValue(Reporting.DpiScaler.ConfigStore.CurrentUser, _
                                                 Reporting.StringTable.GetString(46966),
                                                                 Reporting.StringTable.GetString(248855), Reporting.ReportSettings.RenameOutput.ToString, True)
-            Case OpenItem.Name
+            Case Menu_File_OutputOptions.Name
                 ' The options dialog opens on its third tab, and ShowingOptions is true only while
                 ' it is shown modally.
                 Reporting.ProgressReporter.PositionDialog(Reporting.ProgressReporter.DialogKind.CenterOwner, Me, Reporting.AppContext.ActiveDocument.OptionsForm)
@@ -300,40 +300,40 @@ Partial Public NotInheritable Class OutputFrm
     Private Sub UpdateViewMenuChecks(ByVal sender As Object, ByVal e As System.EventArgs)
 
         'Set Menu Options
-        AboutItem.Checked = (textControl1.ViewMode = CType(512, TXTextControl.ViewMode))
-        ContactItem.Checked = (textControl1.ViewMode = CType(256, TXTextControl.ViewMode))
+        Menu_View_Normal.Checked = (textControl1.ViewMode = CType(512, TXTextControl.ViewMode))
+        Menu_View_PageLayout.Checked = (textControl1.ViewMode = CType(256, TXTextControl.ViewMode))
 
         'Set Page Fit Checks
-        SaveMenuItem.Checked = Not (SettingsButton.Enabled)
-        OpenMenuItem.Checked = Not (BackButton.Enabled)
+        Menu_View_Maintain.Checked = Not (SettingsButton.Enabled)
+        Menu_View_FittoWidth.Checked = Not (BackButton.Enabled)
         GetFirstMenuItem().Checked = Not (ZoomInButton.Enabled)
 
     End Sub
-    Private Sub NavigateMenuItemClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitMenuItem2.Click, UpdateItem.Click, PrintMenuItem.Click, CheckItem.Click, AboutItem.Click, ContactItem.Click, SaveMenuItem.Click, OpenMenuItem.Click, FirstMenuItem.Click, ExportMenuItem.Click, ImportMenuItem.Click, ThirdMenuItem.Click, FourthMenuItem.Click
+    Private Sub NavigateMenuItemClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Menu_View_ToolBar.Click, Menu_View_StatusBar.Click, Menu_View_NavPane.Click, Menu_View_HorizontalRuler.Click, Menu_View_Normal.Click, Menu_View_PageLayout.Click, Menu_View_Maintain.Click, Menu_View_FittoWidth.Click, Menu_View_FittoWidthHeight.Click, Menu_View_PrevPage.Click, Menu_View_NextPage.Click, Menu_View_ExpandTreeview.Click, Menu_View_CollapseTreeview.Click
 
 
         Select Case CType(sender, System.Windows.Forms.ToolStripMenuItem).Name
-            Case ExitMenuItem2.Name
+            Case Menu_View_ToolBar.Name
                 TogglePanel()
-            Case UpdateItem.Name
+            Case Menu_View_StatusBar.Name
                 ToggleOptions()
-            Case PrintMenuItem.Name
+            Case Menu_View_NavPane.Name
                 ToggleTreeView()
-            Case CheckItem.Name
+            Case Menu_View_HorizontalRuler.Name
                 ToggleDetails()
                 textControl1.Focus()
-            Case AboutItem.Name
+            Case Menu_View_Normal.Name
                 ApplyViewMode(1)
-            Case ContactItem.Name
+            Case Menu_View_PageLayout.Name
                 ApplyViewMode(0)
-            Case SaveMenuItem.Name
+            Case Menu_View_Maintain.Name
                 SetPageFitState(_PageFit.Normal, True)
-            Case OpenMenuItem.Name
+            Case Menu_View_FittoWidth.Name
                 SetPageFitState(_PageFit.FitToWidth, True)
             Case GetFirstMenuItem().Name
                 SetPageFitState(_PageFit.FitToWindow, True)
 
-            Case ExportMenuItem.Name
+            Case Menu_View_PrevPage.Name
                 textControl1.Focus()
                 ' Moves back one page; on page 1 it stays on page 1.
                 Dim intNextPage As Integer = textControl1.InputPosition.Page
@@ -348,7 +348,7 @@ Partial Public NotInheritable Class OutputFrm
 
                 System.Windows.Forms.Application.DoEvents()
 
-            Case ImportMenuItem.Name
+            Case Menu_View_NextPage.Name
                 textControl1.Focus()
                 Dim intPrevPage As Integer = textControl1.InputPosition.Page
                 ' Moves forward one page; on the last page it stays there.
@@ -375,7 +375,7 @@ Partial Public NotInheritable Class OutputFrm
     Private Sub UpdateZoomMenuChecks(ByVal sender As Object, ByVal e As System.EventArgs)
 
         'Set Zoom Menu Options
-        WindowMenu.Checked = (textControl1.ZoomFactor = 25)
+        Menu_View_Zoom_25.Checked = (textControl1.ZoomFactor = 25)
         Zoom50MenuItem.Checked = (textControl1.ZoomFactor = 50)
         Zoom75MenuItem.Checked = (textControl1.ZoomFactor = 75)
         Zoom100MenuItem.Checked = (textControl1.ZoomFactor = 100)
@@ -385,7 +385,7 @@ Partial Public NotInheritable Class OutputFrm
 
     End Sub
 
-    Private Sub ZoomItemClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles WindowMenu.Click, Zoom50MenuItem.Click, Zoom75MenuItem.Click, Zoom100MenuItem.Click, Zoom125MenuItem.Click, Zoom150MenuItem.Click, Zoom200MenuItem.Click
+    Private Sub ZoomItemClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Menu_View_Zoom_25.Click, Zoom50MenuItem.Click, Zoom75MenuItem.Click, Zoom100MenuItem.Click, Zoom125MenuItem.Click, Zoom150MenuItem.Click, Zoom200MenuItem.Click
 
         ' The menu text, minus the trimmed characters, must parse as an integer; otherwise CType
         ' raises an exception.
@@ -407,8 +407,8 @@ Partial Public NotInheritable Class OutputFrm
         RedoItem.Enabled = textControl1.CanRedo
         ' Cut and Paste here both follow CanCopy, and Select All follows CanPaste.
         CutItem.Enabled = textControl1.CanCopy
-        PasteItem.Enabled = textControl1.CanCopy
-        SelectAllItem.Enabled = textControl1.CanPaste
+        Menu_Edit_Copy.Enabled = textControl1.CanCopy
+        Menu_Edit_Paste.Enabled = textControl1.CanPaste
         'Load UNDO / REDO Names into Menu
         UndoItem.Text = (Reporting.StringTable.GetString(327265)) + textControl1.UndoActionName
         RedoItem.Text = (Reporting.StringTable.GetString(327278)) + textControl1.RedoActionName

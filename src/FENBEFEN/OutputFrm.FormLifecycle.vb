@@ -250,17 +250,17 @@ Partial Public NotInheritable Class OutputFrm
         If _currentView = DpiScaler.MenuState.Compact Then
             GetFifthMenuItem().Text = StringTable.GetString(326947)
             GetSixthMenuItem().Visible = False
-            PrintItem.Image = Nothing
+            Menu_File_SaveAs.Image = Nothing
         Else
             GetMenuItem211().Text = StringTable.GetString(327000)
             GetSixthMenuItem().Checked = ReportSettings.DevelopersVersion
             If _currentView = DpiScaler.MenuState.Wide Then
                 SaveItem.Visible = False
                 GetSeparator4().Visible = False
-                BookmarkMenuItem.Visible = False
-                ExportMenuItem2.Visible = False
+                Menu_File_Open.Visible = False
+                Menu_File_Recent.Visible = False
             Else
-                PrintItem.Image = Nothing
+                Menu_File_SaveAs.Image = Nothing
             End If
         End If
 
@@ -291,9 +291,9 @@ Partial Public NotInheritable Class OutputFrm
         AddHandler Menu_Tools_Macros_Play.Click, AddressOf MenuSetup.HandleToolsMenuClick
     End Sub
 
-    Private Sub OnRecentMenuOpening(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExportMenuItem2.DropDownOpening
+    Private Sub OnRecentMenuOpening(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Menu_File_Recent.DropDownOpening
         ' The recent-files target must be set before InitRecentFiles uses it.
-        _fileHandler.RecentFilesMenuItem = ExportMenuItem2
+        _fileHandler.RecentFilesMenuItem = Menu_File_Recent
         _fileHandler.InitRecentFiles()
         GetMenuItem175().Checked = ReportSettings.RenameOutput <> 0
     End Sub

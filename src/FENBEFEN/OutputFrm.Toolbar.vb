@@ -125,25 +125,25 @@ Partial Public NotInheritable Class OutputFrm
             If _currentView <> DpiScaler.MenuState.Wide Then
                SaveItem.PerformClick()
             Else
-               PrintItem.PerformClick()
+               Menu_File_SaveAs.PerformClick()
             End If
 
          Case CancelButton.Name
-            ExitItem.PerformClick()
+            Menu_File_Print.PerformClick()
 
          Case ClearButton.Name
             ' Focus moves to the text control first so the paste lands there.
             textControl1.Focus()
-            PasteItem.PerformClick()
+            Menu_Edit_Copy.PerformClick()
 
          Case SaveButton.Name
-            ExportMenuItem.PerformClick()
+            Menu_View_PrevPage.PerformClick()
 
          Case PrintButton.Name
-            ImportMenuItem.PerformClick()
+            Menu_View_NextPage.PerformClick()
 
          Case CopyButton.Name
-            OptionsItem.PerformClick()
+            Menu_Edit_Find.PerformClick()
 
          Case RefreshButton.Name
             Menu_Window_PASSHome.PerformClick()
@@ -160,10 +160,10 @@ Partial Public NotInheritable Class OutputFrm
          Case BrowseButton.Name
             Menu_Window_Spreadsheet.PerformClick()
 
-         ' PrintMenuItem is the item whose check mark SetTreeViewExpanded keeps, so these two
+         ' Menu_View_NavPane is the item whose check mark SetTreeViewExpanded keeps, so these two
          ' buttons switch the tree view.
          Case NextButton.Name, ResetButton.Name
-            PrintMenuItem.PerformClick()
+            Menu_View_NavPane.PerformClick()
 
          Case PreviewButton.Name
             GetThirdMenuItem().PerformClick()
@@ -172,10 +172,10 @@ Partial Public NotInheritable Class OutputFrm
             GetFourthMenuItem().PerformClick()
 
          Case BackButton.Name
-            OpenMenuItem.PerformClick()
+            Menu_View_FittoWidth.PerformClick()
 
          Case SettingsButton.Name
-            SaveMenuItem.PerformClick()
+            Menu_View_Maintain.PerformClick()
 
          Case ZoomInButton.Name
             GetFirstMenuItem().PerformClick()
@@ -190,16 +190,16 @@ Partial Public NotInheritable Class OutputFrm
             Menu_Window_OutputGallery.PerformClick()
 
          Case GetFirstButton().Name
-            ContactItem.PerformClick()
+            Menu_View_PageLayout.PerformClick()
 
          Case GetSecondButton().Name
-            AboutItem.PerformClick()
+            Menu_View_Normal.PerformClick()
 
       End Select
    End Sub
 
    Private Sub OnExpandButtonClick(ByVal pSender As Object, ByVal pEventArgs As EventArgs)
-      ExitMenuItem2.PerformClick()
+      Menu_View_ToolBar.PerformClick()
    End Sub
 
    Private Sub OnOptionsButtonClick(ByVal pSender As Object, ByVal pEventArgs As EventArgs)
@@ -240,7 +240,7 @@ Partial Public NotInheritable Class OutputFrm
 
       _isPageChanging = pExpanded
       MainPanel.Visible = pExpanded
-      ExitMenuItem2.Checked = pExpanded
+      Menu_View_ToolBar.Checked = pExpanded
 
       If pExpanded Then
          DpiScaler.ResizeFontPanel(MainPanel)
@@ -279,7 +279,7 @@ Partial Public NotInheritable Class OutputFrm
       ' separator show only while it is displayed.
       ResetButton.Visible = Not pDisplay
       LogoPictureBox.Visible = Not pDisplay
-      PrintMenuItem.Checked = pDisplay
+      Menu_View_NavPane.Checked = pDisplay
       GetThirdMenuItem().Visible = pDisplay
       GetFourthMenuItem().Visible = pDisplay
       GetWindowSeparatorFour().Visible = pDisplay
@@ -316,7 +316,7 @@ Partial Public NotInheritable Class OutputFrm
       NavigationPanel.Visible = pOn
       FooterPanel2.Visible = pOn
       _isScrolling = pOn
-      UpdateItem.Checked = pOn
+      Menu_View_StatusBar.Checked = pOn
 
    End Sub
 

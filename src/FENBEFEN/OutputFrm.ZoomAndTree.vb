@@ -17,7 +17,7 @@ Partial Public Class OutputFrm
     Private Sub SetTreeVisible(ByVal d As Boolean)
         RulerBar.Visible = d
         _isRefreshing = d
-        CheckItem.Checked = d
+        Menu_View_HorizontalRuler.Checked = d
     End Sub
 
 
@@ -383,8 +383,8 @@ Partial Public Class OutputFrm
                 ZoomInButton.Visible = True
                 GetFirstMenuItem().Visible = True
                 GetFourthPanel().Visible = True
-                ExportMenuItem.Visible = True
-                ImportMenuItem.Visible = True
+                Menu_View_PrevPage.Visible = True
+                Menu_View_NextPage.Visible = True
                 ContactSeparator.Visible = True
                 ' The divisors used by the fit modes in ApplyPageFitZoom are passed here along
                 ' with the view mode.
@@ -398,8 +398,8 @@ Partial Public Class OutputFrm
                 ZoomInButton.Visible = False
                 GetFirstMenuItem().Visible = False
                 GetFourthPanel().Visible = False
-                ExportMenuItem.Visible = False
-                ImportMenuItem.Visible = False
+                Menu_View_PrevPage.Visible = False
+                Menu_View_NextPage.Visible = False
                 ContactSeparator.Visible = False
                 ReportPrinter.CalculateMargins(CInt(ViewMode), WidthDivide, HeightDivide)
                 ' Continuous view gets a 20-pixel left padding; page layout has none.
