@@ -88,7 +88,7 @@ Partial Public NotInheritable Class OutputFrm
         Return Button
     End Function
 
-    Friend Function GetFifthMenuItem() As System.Windows.Forms.ToolStripMenuItem
+    Friend Function GetOutputToGalleryMenuItem() As System.Windows.Forms.ToolStripMenuItem
         Return Menu_File_OutputToGallery
     End Function
 
@@ -96,7 +96,7 @@ Partial Public NotInheritable Class OutputFrm
         Return FirstButton
     End Function
 
-    Friend Function GetFirstMenuItem() As System.Windows.Forms.ToolStripMenuItem
+    Friend Function GetFitToWidthHeightMenuItem() As System.Windows.Forms.ToolStripMenuItem
         Return Menu_View_FittoWidthHeight
     End Function
 
@@ -117,7 +117,7 @@ Partial Public NotInheritable Class OutputFrm
         Return NavigationTree
     End Function
 
-    Friend Function GetFourthMenuItem() As System.Windows.Forms.ToolStripMenuItem
+    Friend Function GetCollapseTreeviewMenuItem() As System.Windows.Forms.ToolStripMenuItem
         Return Menu_View_CollapseTreeview
     End Function
 
@@ -133,7 +133,7 @@ Partial Public NotInheritable Class OutputFrm
         Return MenuItem113
     End Function
 
-    Friend Function GetMenuItem121() As System.Windows.Forms.ToolStripMenuItem
+    Friend Function GetClearMenuItem() As System.Windows.Forms.ToolStripMenuItem
         Return Menu_File_Clear
     End Function
 
@@ -153,23 +153,23 @@ Partial Public NotInheritable Class OutputFrm
         Return MenuItem156
     End Function
 
-    Friend Function GetMenuItem163() As System.Windows.Forms.ToolStripMenuItem
+    Friend Function GetPageSetupMenuItem() As System.Windows.Forms.ToolStripMenuItem
         Return Menu_File_PageSetup
     End Function
 
-    Friend Function GetMenuItem175() As System.Windows.Forms.ToolStripMenuItem
+    Friend Function GetCreatePageBreaksMenuItem() As System.Windows.Forms.ToolStripMenuItem
         Return Menu_File_CreatePageBreaks
     End Function
 
-    Friend Function GetMenuItem211() As System.Windows.Forms.ToolStripMenuItem
+    Friend Function GetCloseWindowMenuItem() As System.Windows.Forms.ToolStripMenuItem
         Return Menu_File_CloseWindow
     End Function
 
-    Friend Function GetMenuItem35() As System.Windows.Forms.ToolStripMenuItem
+    Friend Function GetFontMenuItem() As System.Windows.Forms.ToolStripMenuItem
         Return Menu_Edit_Font
     End Function
 
-    Friend Function GetMenuItem47() As System.Windows.Forms.ToolStripMenuItem
+    Friend Function GetNewWindowMenuItem() As System.Windows.Forms.ToolStripMenuItem
         Return Menu_File_NewWindow
     End Function
 
@@ -213,7 +213,7 @@ Partial Public NotInheritable Class OutputFrm
         Return Separator8
     End Function
 
-    Friend Function GetSixthMenuItem() As System.Windows.Forms.ToolStripMenuItem
+    Friend Function GetAutoAddToGalleryMenuItem() As System.Windows.Forms.ToolStripMenuItem
         Return Menu_File_AutoAddToGallery
     End Function
 
@@ -221,7 +221,7 @@ Partial Public NotInheritable Class OutputFrm
         Return ThirdLabel
     End Function
 
-    Friend Function GetThirdMenuItem() As System.Windows.Forms.ToolStripMenuItem
+    Friend Function GetExpandTreeviewMenuItem() As System.Windows.Forms.ToolStripMenuItem
         Return Menu_View_ExpandTreeview
     End Function
 

@@ -35,7 +35,7 @@ Partial Public NotInheritable Class OutputFrm
             Case Menu_Edit_Paste.Name, PasteMenuItem.Name
                 Paste()
 
-            Case GetMenuItem35().Name, GetMenuItem87().Name
+            Case GetFontMenuItem().Name, GetMenuItem87().Name
                 Font()
 
             Case Menu_Edit_Delete.Name, GetMenuItem92().Name

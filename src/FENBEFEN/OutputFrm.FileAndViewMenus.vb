@@ -21,22 +21,22 @@ Partial Public NotInheritable Class OutputFrm
         Select Case itemName
 
             'File Menu
-            Case GetMenuItem121().Name
+            Case GetClearMenuItem().Name
                 Clear(False)
             Case Menu_File_Open.Name
                 Dim opened As Boolean = FileOpen("", False)
                 UpdateSaveState()
                 Reporting.ReportSettings.DocumentInfo.LastOpenedFile = _fileHandler.DocumentFileName
                 Reporting.CommandDispatcher.Dispatch(5014)
-            Case GetMenuItem47().Name
+            Case GetNewWindowMenuItem().Name
                 Dim newForm As Integer = Reporting.ReportPrinter.AddOutputForm(False)
                 Reporting.DocumentMaintenance.RefreshAll()
             Case OpenInNewWindowMenuItem.Name
                 Dim newForm As Integer = Reporting.ReportPrinter.AddOutputForm(True)
-            Case GetFifthMenuItem().Name
+            Case GetOutputToGalleryMenuItem().Name
                 SaveOutput(_currentView)
                 Reporting.CommandDispatcher.Dispatch(5013)
-            Case GetSixthMenuItem().Name
+            Case GetAutoAddToGalleryMenuItem().Name
                 ' Ignored until the form is initialized, so the check boxes are not synced against
                 ' incomplete state.
                 If _isInitialized Then
@@ -54,9 +54,9 @@ Partial Public NotInheritable Class OutputFrm
                 Print()
             Case Menu_File_PrintPreview.Name
                 PrintPreview()
-            Case GetMenuItem163().Name
+            Case GetPageSetupMenuItem().Name
                 Dim dgrRes As System.Windows.Forms.DialogResult = textControl1.SectionFormatDialog(0)
-            Case GetMenuItem175().Name
+            Case GetCreatePageBreaksMenuItem().Name
                 ' Flips the setting between 0 and 1 (0 gives |0-1| = 1, 1 gives |1-1| = 0), then
                 ' stores the new value as text in the current user's registry.
                 Reporting.ReportSettings.RenameOutput = Math.Abs(Reporting.ReportSettings.RenameOutput - 1)
@@ -74,7 +74,7 @@ Partial Public NotInheritable Class OutputFrm
                 Reporting.AppContext.ActiveDocument.OptionsForm.Dispose()
                 Reporting.ReportSettings.ShowingOptions = False
 
-            Case GetMenuItem211().Name
+            Case GetCloseWindowMenuItem().Name
                 Close()
 
             Case ExitMenuItem.Name
@@ -306,7 +306,7 @@ Partial Public NotInheritable Class OutputFrm
         'Set Page Fit Checks
         Menu_View_Maintain.Checked = Not (SettingsButton.Enabled)
         Menu_View_FittoWidth.Checked = Not (BackButton.Enabled)
-        GetFirstMenuItem().Checked = Not (ZoomInButton.Enabled)
+        GetFitToWidthHeightMenuItem().Checked = Not (ZoomInButton.Enabled)
 
     End Sub
     Private Sub NavigateMenuItemClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Menu_View_ToolBar.Click, Menu_View_StatusBar.Click, Menu_View_NavPane.Click, Menu_View_HorizontalRuler.Click, Menu_View_Normal.Click, Menu_View_PageLayout.Click, Menu_View_Maintain.Click, Menu_View_FittoWidth.Click, Menu_View_FittoWidthHeight.Click, Menu_View_PrevPage.Click, Menu_View_NextPage.Click, Menu_View_ExpandTreeview.Click, Menu_View_CollapseTreeview.Click
@@ -330,7 +330,7 @@ Partial Public NotInheritable Class OutputFrm
                 SetPageFitState(_PageFit.Normal, True)
             Case Menu_View_FittoWidth.Name
                 SetPageFitState(_PageFit.FitToWidth, True)
-            Case GetFirstMenuItem().Name
+            Case GetFitToWidthHeightMenuItem().Name
                 SetPageFitState(_PageFit.FitToWindow, True)
 
             Case Menu_View_PrevPage.Name
@@ -362,10 +362,10 @@ Partial Public NotInheritable Class OutputFrm
 
                 System.Windows.Forms.Application.DoEvents()
 
-            Case GetThirdMenuItem().Name
+            Case GetExpandTreeviewMenuItem().Name
                 NavigationTree.ExpandAll()
 
-            Case GetFourthMenuItem().Name
+            Case GetCollapseTreeviewMenuItem().Name
                 NavigationTree.CollapseAll()
 
         End Select

@@ -245,15 +245,15 @@ Partial Public NotInheritable Class OutputFrm
     Private Sub InitializeMenus()
         MainMenu.ImageScalingSize = New System.Drawing.Size(16, 16)
 
-        GetSixthMenuItem().Checked = ReportSettings.DevelopersVersion
+        GetAutoAddToGalleryMenuItem().Checked = ReportSettings.DevelopersVersion
 
         If _currentView = DpiScaler.MenuState.Compact Then
-            GetFifthMenuItem().Text = StringTable.GetString(326947)
-            GetSixthMenuItem().Visible = False
+            GetOutputToGalleryMenuItem().Text = StringTable.GetString(326947)
+            GetAutoAddToGalleryMenuItem().Visible = False
             Menu_File_SaveAs.Image = Nothing
         Else
-            GetMenuItem211().Text = StringTable.GetString(327000)
-            GetSixthMenuItem().Checked = ReportSettings.DevelopersVersion
+            GetCloseWindowMenuItem().Text = StringTable.GetString(327000)
+            GetAutoAddToGalleryMenuItem().Checked = ReportSettings.DevelopersVersion
             If _currentView = DpiScaler.MenuState.Wide Then
                 SaveItem.Visible = False
                 GetSeparator4().Visible = False
@@ -295,7 +295,7 @@ Partial Public NotInheritable Class OutputFrm
         ' The recent-files target must be set before InitRecentFiles uses it.
         _fileHandler.RecentFilesMenuItem = Menu_File_Recent
         _fileHandler.InitRecentFiles()
-        GetMenuItem175().Checked = ReportSettings.RenameOutput <> 0
+        GetCreatePageBreaksMenuItem().Checked = ReportSettings.RenameOutput <> 0
     End Sub
 End Class
 End Namespace

@@ -166,10 +166,10 @@ Partial Public NotInheritable Class OutputFrm
             Menu_View_NavPane.PerformClick()
 
          Case PreviewButton.Name
-            GetThirdMenuItem().PerformClick()
+            GetExpandTreeviewMenuItem().PerformClick()
 
          Case OkButton.Name
-            GetFourthMenuItem().PerformClick()
+            GetCollapseTreeviewMenuItem().PerformClick()
 
          Case BackButton.Name
             Menu_View_FittoWidth.PerformClick()
@@ -178,10 +178,10 @@ Partial Public NotInheritable Class OutputFrm
             Menu_View_Maintain.PerformClick()
 
          Case ZoomInButton.Name
-            GetFirstMenuItem().PerformClick()
+            GetFitToWidthHeightMenuItem().PerformClick()
 
          Case NextPageButton.Name
-            GetFifthMenuItem().PerformClick()
+            GetOutputToGalleryMenuItem().PerformClick()
 
          Case PrevPageButton.Name
             Menu_Window_Output.PerformClick()
@@ -203,7 +203,7 @@ Partial Public NotInheritable Class OutputFrm
    End Sub
 
    Private Sub OnOptionsButtonClick(ByVal pSender As Object, ByVal pEventArgs As EventArgs)
-      GetSixthMenuItem().PerformClick()
+      GetAutoAddToGalleryMenuItem().PerformClick()
    End Sub
 
    Private Sub SyncCheckBoxes()
@@ -216,9 +216,9 @@ Partial Public NotInheritable Class OutputFrm
          ' Both hosts are updated, this form included, so the checkboxes and menu checks stay
          ' equal to ShowGrid.
          ReportSettings.OutputHost.ShowGridCheckBox.Checked = ReportSettings.ShowGrid
-         ReportSettings.OutputHost.GetSixthMenuItem().Checked = ReportSettings.ShowGrid
+         ReportSettings.OutputHost.GetAutoAddToGalleryMenuItem().Checked = ReportSettings.ShowGrid
          ReportSettings.EditorHost.ShowGridCheckBox.Checked = ReportSettings.ShowGrid
-         ReportSettings.EditorHost.GetSixthMenuItem().Checked = ReportSettings.ShowGrid
+         ReportSettings.EditorHost.GetAutoAddToGalleryMenuItem().Checked = ReportSettings.ShowGrid
          ReportSettings.IsSyncing = False
       End If
 
@@ -280,8 +280,8 @@ Partial Public NotInheritable Class OutputFrm
       ResetButton.Visible = Not pDisplay
       LogoPictureBox.Visible = Not pDisplay
       Menu_View_NavPane.Checked = pDisplay
-      GetThirdMenuItem().Visible = pDisplay
-      GetFourthMenuItem().Visible = pDisplay
+      GetExpandTreeviewMenuItem().Visible = pDisplay
+      GetCollapseTreeviewMenuItem().Visible = pDisplay
       GetWindowSeparatorFour().Visible = pDisplay
 
 

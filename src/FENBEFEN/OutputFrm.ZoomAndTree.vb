@@ -381,7 +381,7 @@ Partial Public Class OutputFrm
             Case _PageView.PageLayout
                 textControl1.ViewMode = TXTextControl.ViewMode.PageView
                 ZoomInButton.Visible = True
-                GetFirstMenuItem().Visible = True
+                GetFitToWidthHeightMenuItem().Visible = True
                 GetFourthPanel().Visible = True
                 Menu_View_PrevPage.Visible = True
                 Menu_View_NextPage.Visible = True
@@ -396,7 +396,7 @@ Partial Public Class OutputFrm
             Case _PageView.Continuous
                 textControl1.ViewMode = TXTextControl.ViewMode.Normal
                 ZoomInButton.Visible = False
-                GetFirstMenuItem().Visible = False
+                GetFitToWidthHeightMenuItem().Visible = False
                 GetFourthPanel().Visible = False
                 Menu_View_PrevPage.Visible = False
                 Menu_View_NextPage.Visible = False
