@@ -123,7 +123,7 @@ Partial Public NotInheritable Class OutputFrm
         textControl1.Select(SelStart, SelEnd - SelStart)
     End Sub
 
-    Private Sub OnFormResize(ByVal d1 As Object, ByVal e1 As System.EventArgs) Handles textControl1.Resize
+    Private Sub OnTextControlResize(ByVal d1 As Object, ByVal e1 As System.EventArgs) Handles textControl1.Resize
 
         If _isInitialized = True Then
             If Me.WindowState <> FormWindowState.Minimized Then

@@ -202,7 +202,7 @@ Partial Public NotInheritable Class OutputFrm
       Menu_View_ToolBar.PerformClick()
    End Sub
 
-   Private Sub OnOptionsButtonClick(ByVal pSender As Object, ByVal pEventArgs As EventArgs)
+   Private Sub OnAutoAddToGalleryClick(ByVal pSender As Object, ByVal pEventArgs As EventArgs)
       GetAutoAddToGalleryMenuItem().PerformClick()
    End Sub
 
