@@ -22,23 +22,23 @@ Partial Public Class OutputFrm
 
 
     ''' <summary>
-    ''' _isPrinting is true only while Ctrl is held. OnCtrlZoomChanged uses it to tell a Ctrl-driven
+    ''' _isCtrlHeld is true only while Ctrl is held. OnCtrlZoomChanged uses it to tell a Ctrl-driven
     ''' zoom inside the text control from zoom changes made by this form.
     ''' </summary>
     Private Sub OnCtrlKeyDown(ByVal d As Object, ByVal e As KeyEventArgs) Handles textControl1.KeyDown
-        If e.KeyCode = Keys.ControlKey Then _isPrinting = True
+        If e.KeyCode = Keys.ControlKey Then _isCtrlHeld = True
     End Sub
 
 
     Private Sub OnCtrlKeyUp(ByVal d As Object, ByVal e As KeyEventArgs) Handles textControl1.KeyUp
-        If e.KeyCode = Keys.ControlKey Then _isPrinting = False
+        If e.KeyCode = Keys.ControlKey Then _isCtrlHeld = False
     End Sub
 
 
     Private Sub OnCtrlZoomChanged(ByVal d As Object, ByVal e As EventArgs) Handles textControl1.Zoomed
         ' A zoom made in the control with Ctrl held drops any fit mode, since the page no longer
         ' fits. It then copies the new factor to the slider and the combo box.
-        If _isPrinting = True Then
+        If _isCtrlHeld = True Then
             If PageFit <> _PageFit.Normal Then
                 SetPageFitState(_PageFit.Normal, False)
             End If

@@ -1000,7 +1000,7 @@ Partial Public NotInheritable Class OutputFrm
     Public HeightDivide As Double
     Public WidthDivide As Double
 
-    Private _isPrinting As Boolean
+    Private _isCtrlHeld As Boolean
 
     ''' <summary>
     ''' Assigning a public field runs no code, unlike a property setter. Changing ViewMode or
