@@ -73,7 +73,7 @@ Partial Public NotInheritable Class ARIMA11
 
         VariableNumber = Factors(1).Var.VarNo
 
-        ModelLabel2 = Reporting.ColumnWriter.BuildEquation(Factors(1), LagCount2, 0)
+        ModelLabel2 = Reporting.ColumnWriter.FormatFactor(Factors(1), LagCount2, 0)
 
         ' BaseLabel keeps the plain equation, before the log wrapper or any drift or mean suffix
         ' is added.

@@ -167,7 +167,7 @@ Partial Public NotInheritable Class GeoRegCode
         GeoRegSum.NumVars = GeoRegSum.Model.NumXVars + 1
         GeoRegSum.YPos = GeoRegSum.NumVars
         GeoRegSum.YVarNo = YVars(1).Var.VarNo
-        GeoRegSum.YName = Reporting.ColumnWriter.VariableNameFromFactorPosition(YVars(1), _missingCount, 0)
+        GeoRegSum.YName = Reporting.ColumnWriter.FormatFactor(YVars(1), _missingCount, 0)
 
         ReDim GeoRegSum.Model.Vars(GeoRegSum.NumVars)
 
@@ -208,7 +208,7 @@ Partial Public NotInheritable Class GeoRegCode
             GeoRegSum.FPos = GeoRegSum.NumVars
             GeoRegSum.Model.Vars(GeoRegSum.FPos) = CType(FreqFactors(1).Clone(), Reporting.Factors.FactorType)
             GeoRegSum.FVarNo = FreqFactors(1).Var.VarNo
-            GeoRegSum.FName = Reporting.ColumnWriter.VariableNameFromFactorPosition(FreqFactors(1), _missingCount, 0)
+            GeoRegSum.FName = Reporting.ColumnWriter.FormatFactor(FreqFactors(1), _missingCount, 0)
             GeoRegSum.Model.Vars(GeoRegSum.FPos).Fixed = 4
         Else
             GeoRegSum.FPos = 0
@@ -219,7 +219,7 @@ Partial Public NotInheritable Class GeoRegCode
             GeoRegSum.NumVars = GeoRegSum.NumVars + 1
             ReDim Preserve GeoRegSum.Model.Vars(0 To GeoRegSum.NumVars)
             GeoRegSum.TPos = GeoRegSum.NumVars
-            GeoRegSum.TName = Reporting.ColumnWriter.VariableNameFromFactorPosition(TermFactors(1), _missingCount, 0)
+            GeoRegSum.TName = Reporting.ColumnWriter.FormatFactor(TermFactors(1), _missingCount, 0)
             GeoRegSum.Model.Vars(GeoRegSum.NumVars) = CType(TermFactors(1).Clone(), Reporting.Factors.FactorType)
             GeoRegSum.TVarNo = TermFactors(1).Var.VarNo
             GeoRegSum.Model.Vars(GeoRegSum.TPos).Fixed = 1
@@ -242,7 +242,7 @@ Partial Public NotInheritable Class GeoRegCode
         ' _modelDegrees ends as the largest VarNo among the model variables. For example, VarNos
         ' 3, 7 and 2 give 7.
         For j = 1 To GeoRegSum.NumVars
-            GeoRegSum.Model.VLab(j) = Reporting.ColumnWriter.VariableNameFromFactorPosition(GeoRegSum.Model.Vars(j), _missingCount, 0)
+            GeoRegSum.Model.VLab(j) = Reporting.ColumnWriter.FormatFactor(GeoRegSum.Model.Vars(j), _missingCount, 0)
             _valueTypes(j) = CType(GeoRegSum.Model.Vars(j).Var.Clone(), Reporting.DataTypes.ValueType)
             If _modelDegrees < GeoRegSum.Model.Vars(j).Var.VarNo Then
                 _modelDegrees = GeoRegSum.Model.Vars(j).Var.VarNo

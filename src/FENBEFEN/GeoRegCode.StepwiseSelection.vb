@@ -252,7 +252,7 @@ Partial Public NotInheritable Class GeoRegCode
 				RSum.Storage.NCols(icount) = RSum.Model.NumXs
 			End Select
 		Next icount
-		Reporting.ColumnWriter.SetUp1(RSum.Storage, _labels, _termArray)
+		Reporting.ColumnWriter.DefineColumns(RSum.Storage, _labels, _termArray)
 		' The setup error is moved into FormError, which the caller checks before continuing.
 		If Len(RSum.Storage.ErrStr) > 0 Then RSum.FormError = RSum.Storage.ErrStr : RSum.Storage.ErrStr = "" : Exit Sub
 

@@ -59,7 +59,7 @@ Partial Public NotInheritable Class ReferenceIntervals
             If _rowCount > 1 Then
                 j = StringTable.GetString(1244763)
             End If
-            d = Trim(ColumnWriter.InsColPrompt(_factors(1), _factorIndex, 0))
+            d = Trim(ColumnWriter.FormatFactor(_factors(1), _factorIndex, 0))
         End If
 
         _footerText = StringTable.GetString(1244895)

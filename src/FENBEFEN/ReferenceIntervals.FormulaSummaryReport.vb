@@ -52,7 +52,7 @@ Partial Public NotInheritable Class ReferenceIntervals
             If _rowCount > 1 Then
                 st3 = StringTable.GetString(1244763)
             End If
-            st2 = Trim(ColumnWriter.Fmtn(_factors(1), _factorIndex, 0))
+            st2 = Trim(ColumnWriter.FormatFactor(_factors(1), _factorIndex, 0))
         End If
 
         _footerText = StringTable.GetString(704194)

@@ -73,7 +73,7 @@ Partial Public NotInheritable Class ReferenceIntervals
 			If _rowCount > 1 Then
 				VS = StringTable.GetString(1244763)
 			End If
-			Vstring = Trim(ColumnWriter.SplitVar(_factors(1), _factorIndex, 0))
+			Vstring = Trim(ColumnWriter.FormatFactor(_factors(1), _factorIndex, 0))
 		End If
 		_footerText = VHStr & _sourceName & StringTable.GetString(909678) & F & StringTable.GetString(1245243) & VLHStr
 		Select Case _rowCount

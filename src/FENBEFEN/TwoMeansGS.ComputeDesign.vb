@@ -413,7 +413,7 @@ Namespace FENBEFEN
                     For Factor1Index = 1 To _breakParams.MaxBreaks
                         _factors(Factor1Index).Varin = SpecParser.ReadFirstValue(0, Effects(Factor1Index).Var.VarNo.ToString())
                     Next Factor1Index
-                    ColumnWriter.WriteBreakTable(Reference, Sheet, _breakParams, _factors, _grid, False, False, 0)
+                    ColumnWriter.SetupBreaks(Reference, Sheet, _breakParams, _factors, _grid, False, False, 0)
                     ReportSettings.PageLayout.OutputWidth = 100
                     ProgressReporter.DoEvents()
                     ' Each unordered pair of break groups runs once per [Step]. Three groups give

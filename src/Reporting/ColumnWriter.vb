@@ -36,26 +36,6 @@ Partial Module ColumnWriter
         Return FormatFactor(factor, nameOption, width)
     End Function
 
-    Function VariableNameFromFactorPosition(ByRef factor As Factors.FactorType, ByVal nameOption As Integer, ByVal width As Integer) As String
-        Return FormatFactor(factor, nameOption, width)
-    End Function
-
-    Function Fmtn(ByRef factor As Factors.FactorType, ByVal nameOption As Integer, ByVal width As Integer) As String
-        Return FormatFactor(factor, nameOption, width)
-    End Function
-
-    Function SplitVar(ByRef factor As Factors.FactorType, ByVal nameOption As Integer, ByVal width As Integer) As String
-        Return FormatFactor(factor, nameOption, width)
-    End Function
-
-    Function InsColPrompt(ByRef factor As Factors.FactorType, ByVal nameOption As Integer, ByVal width As Integer) As String
-        Return FormatFactor(factor, nameOption, width)
-    End Function
-
-    Function BuildEquation(ByRef factor As Factors.FactorType, ByVal nameOption As Integer, ByVal width As Integer) As String
-        Return FormatFactor(factor, nameOption, width)
-    End Function
-
     Function FactorLabel(ByRef factor As Factors.FactorType, ByVal nameOption As Integer, ByVal width As Integer) As String
         Return FormatFactor(factor, nameOption, width)
     End Function
@@ -172,19 +152,11 @@ Partial Module ColumnWriter
         SortGroupNames(varNo, count, names)
     End Sub
 
-    Sub LoadLevels(ByVal varNo As Integer, ByVal count As Integer, ByRef names() As String)
-        SortGroupNames(varNo, count, names)
-    End Sub
-
     ''' <summary>Makes table(index, 1 To count) values of v's kind of data (numbers as Double).</summary>
     Sub StoreLevels(ByVal index As Integer, ByVal count As Integer, ByRef table(,) As Object, ByRef v As DataTypes.ValueType)
         For j As Integer = 1 To count
             table(index, j) = ColumnWidthCalculator.ConvertValue(table(index, j), v.DataType)
         Next
-    End Sub
-
-    Sub FormatLevels(ByVal index As Integer, ByVal count As Integer, ByRef table(,) As Object, ByRef v As DataTypes.ValueType)
-        StoreLevels(index, count, table, v)
     End Sub
 
     '---------------------------------------------------------------- categories of a model
@@ -201,14 +173,6 @@ Partial Module ColumnWriter
         For k As Integer = 1 To count
             rank(order(k)) = k
         Next
-    End Sub
-
-    Sub CatCase(ByVal count As Integer, ByRef values() As Object, ByVal refFlag As Integer, ByVal reference As Object, ByRef order() As Integer, ByRef rank() As Double)
-        SortCategories(count, values, refFlag, reference, order, rank)
-    End Sub
-
-    Sub InitCatLevels(ByVal count As Integer, ByRef values() As Object, ByVal refFlag As Integer, ByVal reference As Object, ByRef order() As Integer, ByRef rank() As Double)
-        SortCategories(count, values, refFlag, reference, order, rank)
     End Sub
 
     Sub OrderCategories(ByVal count As Integer, ByRef values() As Object, ByVal refFlag As Integer, ByVal reference As Object, ByRef order() As Integer, ByRef rank() As Double)
@@ -263,10 +227,6 @@ Partial Module ColumnWriter
         Next
     End Sub
 
-    Sub AssignColumns(ByRef breaks As ReportTypes.BreakParmType, ByRef factors() As Factors.FactorType, ByRef levels(,) As Object, ByVal printTable As Boolean, ByVal printCounts As Boolean, ByVal nameOption As Integer)
-        SetupBreaks(breaks, factors, levels, printTable, printCounts, nameOption)
-    End Sub
-
     Sub LBreaks(ByRef breaks As ReportTypes.BreakParmType, ByRef factors() As Factors.FactorType, ByRef levels(,) As Object, ByVal printTable As Boolean, ByVal printCounts As Boolean, ByVal nameOption As Integer)
         SetupBreaks(breaks, factors, levels, printTable, printCounts, nameOption)
     End Sub
@@ -275,7 +235,7 @@ Partial Module ColumnWriter
         SetupBreaks(breaks, factors, levels, printTable, printCounts, nameOption)
     End Sub
 
-    Sub WriteBreakTable(ByVal reference As String, ByVal sheet As String, ByRef breaks As ReportTypes.BreakParmType, ByRef factors() As Factors.FactorType, ByRef levels(,) As Object, ByVal printTable As Boolean, ByVal printCounts As Boolean, ByVal nameOption As Integer)
+    Sub SetupBreaks(ByVal reference As String, ByVal sheet As String, ByRef breaks As ReportTypes.BreakParmType, ByRef factors() As Factors.FactorType, ByRef levels(,) As Object, ByVal printTable As Boolean, ByVal printCounts As Boolean, ByVal nameOption As Integer)
         SetupBreaks(breaks, factors, levels, printTable, printCounts, nameOption)
     End Sub
 
@@ -368,10 +328,6 @@ Partial Module ColumnWriter
         Next
     End Sub
 
-    Sub SetUp1(ByRef storage As SectionVariable.StorageType, ByRef names() As String, ByRef cells() As ReportTypes.CellRecord)
-        DefineColumns(storage, names, cells)
-    End Sub
-
     Sub MapColumns(ByRef storage As SectionVariable.StorageType, ByRef names() As String, ByRef cells() As ReportTypes.CellRecord)
         DefineColumns(storage, names, cells)
     End Sub
@@ -393,10 +349,6 @@ Partial Module ColumnWriter
     End Sub
 
     Sub AssignColumns(ByRef storage As SectionVariable.StorageType, ByRef names() As String, ByRef cells() As ReportTypes.CellRecord)
-        DefineColumns(storage, names, cells)
-    End Sub
-
-    Sub CalcStatSections(ByRef storage As SectionVariable.StorageType, ByRef names() As String, ByRef cells() As ReportTypes.CellRecord)
         DefineColumns(storage, names, cells)
     End Sub
 

@@ -160,7 +160,7 @@ Partial Friend NotInheritable Class CorrelationCalculator
         If DefaultPointStyle.StrataVar > 0 Then
             ' Entries are matched to StrataLabels again by text below, so their indices follow
             ' whatever order this call leaves.
-            Call ColumnWriter.LoadLevels(Values(DefaultPointStyle.StrataVar).VarNo, DefaultPointStyle.StrataCount, DefaultPointStyle.StrataLabels)
+            Call ColumnWriter.SortGroupNames(Values(DefaultPointStyle.StrataVar).VarNo, DefaultPointStyle.StrataCount, DefaultPointStyle.StrataLabels)
             DefaultPointStyle.LocalStrata = DefaultPointStyle.StrataCount
         Else
             DefaultPointStyle.LocalStrata = DefaultPointStyle.SetSize

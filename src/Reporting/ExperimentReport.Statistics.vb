@@ -212,7 +212,7 @@ Partial Friend NotInheritable Class ExperimentReport
             Table(CharIndex, 1) = Grid(1, CharIndex)
             Table(CharIndex, 2) = Grid(2, CharIndex)
          End If
-         ColumnWriter.FormatLevels(CharIndex, 2, Table, FactorsByIndex(CharIndex).Var)
+         ColumnWriter.StoreLevels(CharIndex, 2, Table, FactorsByIndex(CharIndex).Var)
          ' The check is repeated after FormatLevels, against the Table entries as they stand then.
          If Table(CharIndex, 1) > Table(CharIndex, 2) Then
             For RowCounter = 1 To ExperimentCount

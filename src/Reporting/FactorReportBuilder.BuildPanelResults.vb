@@ -136,7 +136,7 @@ Partial Friend NotInheritable Class FactorReportBuilder
             Next
         End If
 
-        ColumnWriter.AssignColumns(BreakParm, Factors, CellData, False, False, 0)
+        ColumnWriter.SetupBreaks(BreakParm, Factors, CellData, False, False, 0)
 
         ReportSettings.PageLayout.OutputWidth = 100
         ProgressReporter.DoEvents()

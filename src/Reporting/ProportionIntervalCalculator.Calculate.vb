@@ -79,7 +79,7 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
             For v = 1 To BreakParameters.MaxBreaks
                 FactorList(v).Varin = SecondaryFactorList(v).Var.VarNo
             Next v
-            ColumnWriter.AssignColumns(BreakParameters, FactorList, GridCells, False, False, 0)
+            ColumnWriter.SetupBreaks(BreakParameters, FactorList, GridCells, False, False, 0)
             RecordHolder = PrintMode.Extended
             ReportTitle = CStr(cells(17).ParagraphValues(0))
         End If

@@ -445,7 +445,7 @@ Partial Friend Module RegressionMethods
             End Select
          Next I
 
-         Call ColumnWriter.CalcStatSections(LinRegA.S, Word, Records)
+         Call ColumnWriter.DefineColumns(LinRegA.S, Word, Records)
          ' The error text is moved to FormError and cleared, so a later call does not see it
          ' again.
          If Len(LinRegA.S.ErrStr) > 0 Then

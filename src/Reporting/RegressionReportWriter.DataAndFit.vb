@@ -189,7 +189,7 @@ Namespace Reporting
             ' Levels can only be fixed after every row has been read. Until then, Cp holds the
             ' order in which each value was first seen.
             For J = 1 To D.NumCXVars : ixv = J + D.NumNXVars
-               Call ColumnWriter.InitCatLevels(D.Model.Cat(J).NumC, D.Model.Cat(J).C, D.Model.Vars(ixv).RefFlag, D.Model.Vars(ixv).Ref, D.Model.Cat(J).CI, D.Model.Cat(J).CIS)
+               Call ColumnWriter.SortCategories(D.Model.Cat(J).NumC, D.Model.Cat(J).C, D.Model.Vars(ixv).RefFlag, D.Model.Vars(ixv).Ref, D.Model.Cat(J).CI, D.Model.Cat(J).CIS)
                Call ColumnWriter.TabulateCategories(D.Model.Cat(J).NumC, D.Model.Cat(J).C, D.Model.Cat(J).CI, D.Model.Cat(J).CIS, D.Model.Vars(ixv).Var)
                D.Model.Vars(ixv).NumLevels = D.Model.Cat(J).NumC
             Next J

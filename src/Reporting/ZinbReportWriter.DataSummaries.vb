@@ -419,7 +419,7 @@ Namespace Reporting
                             catVarPos = catIndex + .NumNXVars
                             ' Categories are coded only after every row is read, because the set
                             ' of levels is complete only then.
-                            Call ColumnWriter.CatCase(.Cat(catIndex).NumC, .Cat(catIndex).C, .Vars(catVarPos).RefFlag, .Vars(catVarPos).Ref, .Cat(catIndex).CI, .Cat(catIndex).CIS)
+                            Call ColumnWriter.SortCategories(.Cat(catIndex).NumC, .Cat(catIndex).C, .Vars(catVarPos).RefFlag, .Vars(catVarPos).Ref, .Cat(catIndex).CI, .Cat(catIndex).CIS)
                             Call ColumnWriter.TabulateCategories(.Cat(catIndex).NumC, .Cat(catIndex).C, .Cat(catIndex).CI, .Cat(catIndex).CIS, .Vars(catVarPos).Var)
                             .Vars(catVarPos).NumLevels = .Cat(catIndex).NumC
                         Next catIndex
@@ -453,7 +453,7 @@ Namespace Reporting
 
                         For catIndex1 = 1 To .NumCXVars
                             catVarPos1 = catIndex1 + .NumNXVars
-                            Call ColumnWriter.CatCase(.Cat(catIndex1).NumC, .Cat(catIndex1).C, .Vars(catVarPos1).RefFlag, .Vars(catVarPos1).Ref, .Cat(catIndex1).CI, .Cat(catIndex1).CIS)
+                            Call ColumnWriter.SortCategories(.Cat(catIndex1).NumC, .Cat(catIndex1).C, .Vars(catVarPos1).RefFlag, .Vars(catVarPos1).Ref, .Cat(catIndex1).CI, .Cat(catIndex1).CIS)
                             Call ColumnWriter.TabulateCategories(.Cat(catIndex1).NumC, .Cat(catIndex1).C, .Cat(catIndex1).CI, .Cat(catIndex1).CIS, .Vars(catVarPos1).Var)
                             .Vars(catVarPos1).NumLevels = .Cat(catIndex1).NumC
                         Next catIndex1
