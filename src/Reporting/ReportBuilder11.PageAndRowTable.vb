@@ -79,13 +79,13 @@ Partial Friend NotInheritable Class ReportBuilder11
             _analysisMode = 1 : BuildCorrelationTable()
         End If
         If _gridCells(227).ParagraphValues(0) <> 0 Then
-            _analysisMode = 1 : BuildSectionTable()
+            _analysisMode = 1 : WriteEigenvalueTable()
         End If
         If _gridCells(228).ParagraphValues(0) <> 0 Then
             _analysisMode = 2 : BuildCorrelationTable()
         End If
         If _gridCells(229).ParagraphValues(0) <> 0 Then
-            _analysisMode = 2 : BuildSectionTable()
+            _analysisMode = 2 : WriteEigenvalueTable()
         End If
 
         ' Frame kind 5 is written only for robust fits.

@@ -8,7 +8,7 @@ Partial Friend NotInheritable Class ReportBuilder5
 ''' Prints bootstrap confidence limits per coefficient, then per missing response, then a method
 ''' summary and notes. A nonzero BT.Trouble ends it after the first title page.
 ''' </summary>
-Private Sub PrintResultsReport()
+Private Sub WriteBootstrapLimits()
 
     Dim A1() As Double
     Dim TempStr As String

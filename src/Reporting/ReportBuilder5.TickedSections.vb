@@ -54,7 +54,7 @@ Partial Friend NotInheritable Class ReportBuilder5
         If _model.BT.Active <> 0 Then
             _model.BT.N = _model.N
             RowPredictor.RunBootstrap(_model, _panelForm)
-            PrintResultsReport()
+            WriteBootstrapLimits()
         End If
 
         If _dataRows(216).ParagraphValues(0) <> 0 Then WriteModelSummary()
@@ -75,7 +75,7 @@ Partial Friend NotInheritable Class ReportBuilder5
             RegressionSolver.PrepareMatrices(_model)
         End If
 
-        ' FillMatrixPage and BuildSectionTable read _precision, so it must be set before each
+        ' FillMatrixPage and WriteEigenvalueTable read _precision, so it must be set before each
         ' call.
         If _dataRows(226).ParagraphValues(0) <> 0 Then
             _precision = 1
@@ -83,7 +83,7 @@ Partial Friend NotInheritable Class ReportBuilder5
         End If
         If _dataRows(227).ParagraphValues(0) <> 0 Then
             _precision = 1
-            BuildSectionTable()
+            WriteEigenvalueTable()
         End If
         If _dataRows(228).ParagraphValues(0) <> 0 Then
             _precision = 2
@@ -91,7 +91,7 @@ Partial Friend NotInheritable Class ReportBuilder5
         End If
         If _dataRows(229).ParagraphValues(0) <> 0 Then
             _precision = 2
-            BuildSectionTable()
+            WriteEigenvalueTable()
         End If
 
         ' Ruler count 5 is used only when robust fitting is active.

@@ -211,7 +211,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         ' nonzero.
         If Mode = 417 Then
             If ColumnWidth <> 0 Then WriteEquivalenceLimits()
-            If RowHeight <> 0 Then ApplyTableLayout()
+            If RowHeight <> 0 Then WriteEquivalenceSection()
             If LeftMargin <> 0 Then WriteEquivalenceTStatistics()
             If TopMargin <> 0 Then WriteEquivalenceProbabilities()
             If TitleOffset <> 0 Then

@@ -6,7 +6,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
     ''' interval), then, when enabled, one explanatory table per row. Index 0 of _cellValues and
     ''' Categories is never filled; cells and text use index 1 onward.
     ''' </summary>
-    Private Sub ApplyTableLayout()
+    Private Sub WriteEquivalenceSection()
         HeData.FirstSectionTitle = 1
         ReportSettings.PageLayout.TitleIndent = If(Chi <> 0, 25, 8)
         HeData.TitleRuler = _rulers(1)
