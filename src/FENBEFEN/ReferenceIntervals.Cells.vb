@@ -185,7 +185,7 @@ Partial Public NotInheritable Class ReferenceIntervals
     ''' their bootstrap confidence limits, as computed (0) or back-transformed (1), and the
     ''' estimator's settings.
     ''' </summary>
-    Private Sub Calculate(ByVal printOption As Integer)
+    Private Sub WriteOneSidedRobustIntervals(ByVal printOption As Integer)
         If printOption = 1 And _mode2 = 0 Then Exit Sub
         BuildReport(_mode, printOption, 2)
         For _rowIndex = 1 To _rowCount

@@ -281,12 +281,12 @@ Partial Public NotInheritable Class ReferenceIntervals
             ' order shown.
             Case 0 'Both tails.
                 If _marginLeft <> 0 Then
-                    Compute(0)
-                    Compute(1)
+                    WriteTwoSidedParametricIntervals(0)
+                    WriteTwoSidedParametricIntervals(1)
                 End If
                 If _tableHeight <> 0 Then
-                    RunPass(0)
-                    RunPass(1)
+                    WriteTwoSidedNonparametricIntervals(0)
+                    WriteTwoSidedNonparametricIntervals(1)
                 End If
                 If _marginRight <> 0 Then
                     ExportIntervals(0)
@@ -294,16 +294,16 @@ Partial Public NotInheritable Class ReferenceIntervals
                 End If
             Case 1, 2 'One sided.
                 If _marginLeft <> 0 Then
-                    ComputeIntervals(0)
-                    ComputeIntervals(1)
+                    WriteOneSidedParametricIntervals(0)
+                    WriteOneSidedParametricIntervals(1)
                 End If
                 If _tableHeight <> 0 Then
                     WriteOneSidedNonparametricIntervals(0)
                     WriteOneSidedNonparametricIntervals(1)
                 End If
                 If _marginRight <> 0 Then
-                    Calculate(0)
-                    Calculate(1)
+                    WriteOneSidedRobustIntervals(0)
+                    WriteOneSidedRobustIntervals(1)
                 End If
         End Select
 
