@@ -294,9 +294,9 @@ Partial Friend NotInheritable Class ReportWriter
         ProgressReporter.DoEvents()
 
         NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(852774))
-        ' FitModel and RunStepwiseSearch report failure by leaving text in _model.Model, the same
+        ' ReadData and RunStepwiseSearch report failure by leaving text in _model.Model, the same
         ' field used for the messages above.
-        FitModel()
+        ReadData()
         If Len(_model.Model) > 0 Then
             GoTo ShowMessage
         End If
