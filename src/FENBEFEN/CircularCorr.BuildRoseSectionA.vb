@@ -44,7 +44,7 @@ Partial Public NotInheritable Class CircularCorr
 				' heading columns.
 				ReDim _rowValues(8)
 				_rowValues(1) = _sectionInfos(_groupIndex).Labels(1)
-				_rowValues(2) = ValueFormatter.FormatValue(_groupStats(_groupIndex).GroupValue, StringTable.GetString(5586))
+				_rowValues(2) = ValueFormatter.FormatValue(_groupStats(_groupIndex).Count, StringTable.GetString(5586))
 				_rowValues(3) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, _groupStats(_groupIndex).Estimate.Value, _roseSettings.DataType), _labelFormat)
 				_rowValues(4) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, _groupStats(_groupIndex).Estimate.Lower, _roseSettings.DataType), _labelFormat)
 				_rowValues(5) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, _groupStats(_groupIndex).Estimate.Upper, _roseSettings.DataType), _labelFormat)

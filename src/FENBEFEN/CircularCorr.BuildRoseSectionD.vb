@@ -61,9 +61,9 @@ Partial Public NotInheritable Class CircularCorr
             _rowValues(3) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, _groupStats(_groupIndex).DirectionLimits.Value, _roseSettings.DataType), _labelFormat)
             _rowValues(4) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, _groupStats(_groupIndex).DirectionLimits.Lower, _roseSettings.DataType), _labelFormat)
             _rowValues(5) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, _groupStats(_groupIndex).DirectionLimits.Upper, _roseSettings.DataType), _labelFormat)
-            _rowValues(6) = ValueFormatter.FormatValue(_groupStats(_groupIndex).MeanLength.Value, _labelFormat)
-            _rowValues(7) = ValueFormatter.FormatValue(_groupStats(_groupIndex).MeanLength.Lower, _labelFormat)
-            _rowValues(8) = ValueFormatter.FormatValue(_groupStats(_groupIndex).MeanLength.Upper, _labelFormat)
+            _rowValues(6) = ValueFormatter.FormatValue(_groupStats(_groupIndex).KappaLimits.Value, _labelFormat)
+            _rowValues(7) = ValueFormatter.FormatValue(_groupStats(_groupIndex).KappaLimits.Lower, _labelFormat)
+            _rowValues(8) = ValueFormatter.FormatValue(_groupStats(_groupIndex).KappaLimits.Upper, _labelFormat)
 
 
             'Output this line.

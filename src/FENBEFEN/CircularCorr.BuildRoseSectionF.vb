@@ -36,10 +36,10 @@ Partial Public NotInheritable Class CircularCorr
             _rowValues(1) = _sectionInfos(_groupIndex).GrpString(1)
             ' The count uses its own format string instead of _labelFormat.
             _rowValues(2) = ValueFormatter.FormatValue(_groupStats(_groupIndex).Count, StringTable.GetString(5586))
-            _rowValues(3) = ValueFormatter.FormatValue(_groupStats(_groupIndex).Statistic1, _labelFormat)
-            _rowValues(4) = ValueFormatter.FormatValue(_groupStats(_groupIndex).Statistic2, _labelFormat)
-            _rowValues(5) = ValueFormatter.FormatValue(_groupStats(_groupIndex).Statistic3, _labelFormat)
-            _rowValues(6) = ValueFormatter.FormatValue(_groupStats(_groupIndex).Statistic4, _labelFormat)
+            _rowValues(3) = ValueFormatter.FormatValue(_groupStats(_groupIndex).ConcentrationTest, _labelFormat)
+            _rowValues(4) = ValueFormatter.FormatValue(_groupStats(_groupIndex).LinearTest, _labelFormat)
+            _rowValues(5) = ValueFormatter.FormatValue(_groupStats(_groupIndex).ZTest, _labelFormat)
+            _rowValues(6) = ValueFormatter.FormatValue(_groupStats(_groupIndex).RayleighTest, _labelFormat)
             _rowValues(7) = ValueFormatter.FormatValue(_groupStats(_groupIndex).Statistic5, _labelFormat)
             _rowValues(8) = ValueFormatter.FormatValue(_groupStats(_groupIndex).Statistic6, _labelFormat)
             ' Angles are held in degrees and are converted to the unit set by DataType before

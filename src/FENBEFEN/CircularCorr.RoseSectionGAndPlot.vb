@@ -36,7 +36,7 @@ Partial Public NotInheritable Class CircularCorr
             ' Directions are held in degrees and converted to the unit of the data type only for
             ' display.
             _rowValues(3) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, _groupStats(_groupIndex).MeanDirection, _roseSettings.DataType), _labelFormat)
-            _rowValues(4) = ValueFormatter.FormatValue(_groupStats(_groupIndex).MeanLength, _labelFormat)
+            _rowValues(4) = ValueFormatter.FormatValue(_groupStats(_groupIndex).KappaLimits, _labelFormat)
             _rowValues(5) = ValueFormatter.FormatValue(_groupStats(_groupIndex).CircularVariance, _labelFormat)
             _rowValues(6) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, _groupStats(_groupIndex).MedianDirection, _roseSettings.DataType), _labelFormat)
             _rowValues(7) = ValueFormatter.FormatValue(_groupStats(_groupIndex).AngularDeviation, _labelFormat)

@@ -49,25 +49,25 @@ Private Sub ComputeResidualStatistics()
           NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(Math.Abs(RowUsedFlag)))
         End If
         If CurrentObservation.Actual <> -1.7E+308 Then
-          .SumAbsResid = .SumAbsResid + Math.Abs(CurrentObservation.Interval.Residual)
+          .SumAbsResid = .SumAbsResid + Math.Abs(CurrentObservation.Pred.Residual)
           ' The percent error is taken against the actual value. When that is near zero it falls
           ' back to the predicted value, and then to the raw residual, so every non-missing row
           ' adds to AAPErrorN.
           If Math.Abs(CurrentObservation.Actual) > ReportSettings.Epsilon Then
-            .AAPError = .AAPError + Math.Abs(CurrentObservation.Interval.Residual / CurrentObservation.Actual)
+            .AAPError = .AAPError + Math.Abs(CurrentObservation.Pred.Residual / CurrentObservation.Actual)
             .AAPErrorN = .AAPErrorN + 1
-          ElseIf Math.Abs(CurrentObservation.Interval.Predicted) > ReportSettings.Epsilon Then
-            .AAPError = .AAPError + Math.Abs(CurrentObservation.Interval.Residual / CurrentObservation.Interval.Predicted)
+          ElseIf Math.Abs(CurrentObservation.Pred.Predicted) > ReportSettings.Epsilon Then
+            .AAPError = .AAPError + Math.Abs(CurrentObservation.Pred.Residual / CurrentObservation.Pred.Predicted)
             .AAPErrorN = .AAPErrorN + 1
           Else
-            .AAPError = .AAPError + Math.Abs(CurrentObservation.Interval.Residual)
+            .AAPError = .AAPError + Math.Abs(CurrentObservation.Pred.Residual)
             .AAPErrorN = .AAPErrorN + 1
           End If
           ' Residuals are packed densely, and NumNoMissResid is both the count and the last filled
           ' index.
-          If CurrentObservation.Interval.Residual <> -1.7E+308 Then
+          If CurrentObservation.Pred.Residual <> -1.7E+308 Then
             .NumNoMissResid = .NumNoMissResid + 1
-            .A.Resid(.NumNoMissResid) = CurrentObservation.Interval.Residual
+            .A.Resid(.NumNoMissResid) = CurrentObservation.Pred.Residual
           End If
         End If
         If .S.NumSVC > 0 Then
@@ -75,21 +75,21 @@ Private Sub ComputeResidualStatistics()
             If .S.SV(CurrentCase).Active = 1 Then
               Select Case CurrentCase
                 Case 1
-                  CellWriter.AddWeighted(CurrentObservation.Interval.Predicted, RowUsedFlag, .S.SV(CurrentCase).FCol)
+                  CellWriter.AddWeighted(CurrentObservation.Pred.Predicted, RowUsedFlag, .S.SV(CurrentCase).FCol)
                 Case 2
-                  CellWriter.AddWeighted(CurrentObservation.Interval.Residual, RowUsedFlag, .S.SV(CurrentCase).FCol)
+                  CellWriter.AddWeighted(CurrentObservation.Pred.Residual, RowUsedFlag, .S.SV(CurrentCase).FCol)
                 Case 3
-                  CellWriter.AddWeighted(CurrentObservation.Interval.BaselineTerm.SE, RowUsedFlag, .S.SV(CurrentCase).FCol)
+                  CellWriter.AddWeighted(CurrentObservation.Pred.MeanLimits.SE, RowUsedFlag, .S.SV(CurrentCase).FCol)
                 Case 4
-                  CellWriter.AddWeighted(CurrentObservation.Interval.BaselineTerm.Lower, RowUsedFlag, .S.SV(CurrentCase).FCol)
+                  CellWriter.AddWeighted(CurrentObservation.Pred.MeanLimits.Lower, RowUsedFlag, .S.SV(CurrentCase).FCol)
                 Case 5
-                  CellWriter.AddWeighted(CurrentObservation.Interval.BaselineTerm.Upper, RowUsedFlag, .S.SV(CurrentCase).FCol)
+                  CellWriter.AddWeighted(CurrentObservation.Pred.MeanLimits.Upper, RowUsedFlag, .S.SV(CurrentCase).FCol)
                 Case 6
-                  CellWriter.AddWeighted(CurrentObservation.Interval.AlternateBounds.SE, RowUsedFlag, .S.SV(CurrentCase).FCol)
+                  CellWriter.AddWeighted(CurrentObservation.Pred.PredLimits.SE, RowUsedFlag, .S.SV(CurrentCase).FCol)
                 Case 7
-                  CellWriter.AddWeighted(CurrentObservation.Interval.AlternateBounds.Lower, RowUsedFlag, .S.SV(CurrentCase).FCol)
+                  CellWriter.AddWeighted(CurrentObservation.Pred.PredLimits.Lower, RowUsedFlag, .S.SV(CurrentCase).FCol)
                 Case 8
-                  CellWriter.AddWeighted(CurrentObservation.Interval.AlternateBounds.Upper, RowUsedFlag, .S.SV(CurrentCase).FCol)
+                  CellWriter.AddWeighted(CurrentObservation.Pred.PredLimits.Upper, RowUsedFlag, .S.SV(CurrentCase).FCol)
               End Select
             End If
           Next

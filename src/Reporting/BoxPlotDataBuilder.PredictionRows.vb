@@ -58,7 +58,7 @@ Partial Friend NotInheritable Class BoxPlotDataBuilder
                 Case 1
                     ' With AllRows at 0, only rows whose prediction equals -1.7E+308 are listed.
                     ' Any AllRows of 1 or more lists every row.
-                    If _options.AllRows >= 1 Or CurrentObservation.Predicted = -1.7E+308 Then
+                    If _options.AllRows >= 1 Or CurrentObservation.ActualY = -1.7E+308 Then
                         RowCount += 1
                         ' RowCount counts printed rows only, so the cap applies to listed rows,
                         ' not observations. Leaving here skips the _linesOnPage reset but still
@@ -98,22 +98,22 @@ Partial Friend NotInheritable Class BoxPlotDataBuilder
                         ' The absolute value is shown, so a negative flag prints without its sign.
                         _rowValues(1) = Math.Abs(RowUsedFlag)
 
-                        _rowValues(2) = ValueFormatter.FormatValue(CurrentObservation.Predicted, _options.Fmt(14))
+                        _rowValues(2) = ValueFormatter.FormatValue(CurrentObservation.ActualY, _options.Fmt(14))
 
-                        _rowValues(3) = ValueFormatter.FormatValue(CurrentObservation.Interval.Estimate, _options.Fmt(14))
+                        _rowValues(3) = ValueFormatter.FormatValue(CurrentObservation.Pred.Estimate, _options.Fmt(14))
                         ' The standard error uses format 11, while the other numeric columns use
                         ' format 14.
-                        _rowValues(4) = ValueFormatter.FormatValue(CurrentObservation.Interval.BaselineTerm.SE, _options.Fmt(11))
+                        _rowValues(4) = ValueFormatter.FormatValue(CurrentObservation.Pred.MeanLimits.SE, _options.Fmt(11))
 
-                        _rowValues(5) = ValueFormatter.FormatValue(CurrentObservation.Interval.BaselineTerm.Lower, _options.Fmt(14))
-                        _rowValues(6) = ValueFormatter.FormatValue(CurrentObservation.Interval.BaselineTerm.Upper, _options.Fmt(14))
+                        _rowValues(5) = ValueFormatter.FormatValue(CurrentObservation.Pred.MeanLimits.Lower, _options.Fmt(14))
+                        _rowValues(6) = ValueFormatter.FormatValue(CurrentObservation.Pred.MeanLimits.Upper, _options.Fmt(14))
 
                         ReportPrinter.Invoke(_rowValues(1), _rowCounter, _rowValues(2), _rowCounter, _rowValues(3), _rowCounter, _rowValues(4), _rowCounter, _rowValues(5), _rowCounter, _rowValues(6), _rowCounter, _document)
                     End If
 
 
                 Case 2
-                    If _options.AllRows >= 1 Or CurrentObservation.Predicted = -1.7E+308 Then
+                    If _options.AllRows >= 1 Or CurrentObservation.ActualY = -1.7E+308 Then
                         RowCount += 1
                         If RowCount > RowLimit Then Exit For
 
@@ -143,18 +143,18 @@ Partial Friend NotInheritable Class BoxPlotDataBuilder
                         _linesOnPage += 1
 
                         _rowValues(1) = Math.Abs(RowUsedFlag)
-                        _rowValues(2) = ValueFormatter.FormatValue(CurrentObservation.Predicted, _options.Fmt(14))
-                        _rowValues(3) = ValueFormatter.FormatValue(CurrentObservation.Interval.Estimate, _options.Fmt(14))
-                        _rowValues(4) = ValueFormatter.FormatValue(CurrentObservation.Interval.AlternateBounds.SE, _options.Fmt(11))
+                        _rowValues(2) = ValueFormatter.FormatValue(CurrentObservation.ActualY, _options.Fmt(14))
+                        _rowValues(3) = ValueFormatter.FormatValue(CurrentObservation.Pred.Estimate, _options.Fmt(14))
+                        _rowValues(4) = ValueFormatter.FormatValue(CurrentObservation.Pred.PredLimits.SE, _options.Fmt(11))
 
-                        _rowValues(5) = ValueFormatter.FormatValue(CurrentObservation.Interval.AlternateBounds.Lower, _options.Fmt(14))
-                        _rowValues(6) = ValueFormatter.FormatValue(CurrentObservation.Interval.AlternateBounds.Upper, _options.Fmt(14))
+                        _rowValues(5) = ValueFormatter.FormatValue(CurrentObservation.Pred.PredLimits.Lower, _options.Fmt(14))
+                        _rowValues(6) = ValueFormatter.FormatValue(CurrentObservation.Pred.PredLimits.Upper, _options.Fmt(14))
 
                         ReportPrinter.Invoke(_rowValues(1), _rowCounter, _rowValues(2), _rowCounter, _rowValues(3), _rowCounter, _rowValues(4), _rowCounter, _rowValues(5), _rowCounter, _rowValues(6), _rowCounter, _document)
                     End If
 
                 Case 3
-                    If _options.AllRows >= 1 Or CurrentObservation.Predicted = -1.7E+308 Then
+                    If _options.AllRows >= 1 Or CurrentObservation.ActualY = -1.7E+308 Then
                         RowCount += 1
                         If RowCount > RowLimit Then Exit For
 
@@ -184,17 +184,17 @@ Partial Friend NotInheritable Class BoxPlotDataBuilder
                         _linesOnPage += 1
 
                         _rowValues(1) = Math.Abs(RowUsedFlag)
-                        _rowValues(2) = ValueFormatter.FormatValue(CurrentObservation.Predicted, _options.Fmt(14))
-                        _rowValues(3) = ValueFormatter.FormatValue(CurrentObservation.Interval.Estimate, _options.Fmt(14))
-                        _rowValues(4) = ValueFormatter.FormatValue(CurrentObservation.Interval.StdError, _options.Fmt(14))
+                        _rowValues(2) = ValueFormatter.FormatValue(CurrentObservation.ActualY, _options.Fmt(14))
+                        _rowValues(3) = ValueFormatter.FormatValue(CurrentObservation.Pred.Estimate, _options.Fmt(14))
+                        _rowValues(4) = ValueFormatter.FormatValue(CurrentObservation.Pred.Residual, _options.Fmt(14))
                         ' The square root is taken only for a non-negative variance; otherwise
                         ' column 6 stays blank.
-                        If CurrentObservation.Interval.Variance >= 0 Then _rowValues(6) = ValueFormatter.FormatValue(Math.Sqrt(Math.Abs(CurrentObservation.Interval.Variance)), _options.Fmt(6))
-                        ' Percent variation is |StdError / Predicted| * 100, e.g. 2.5 / 50 gives
+                        If CurrentObservation.Pred.Variance >= 0 Then _rowValues(6) = ValueFormatter.FormatValue(Math.Sqrt(Math.Abs(CurrentObservation.Pred.Variance)), _options.Fmt(6))
+                        ' Percent variation is |Residual / ActualY| * 100, e.g. 2.5 / 50 gives
                         ' 5. It is skipped when the prediction is within Epsilon of zero or either
                         ' value is -1.7E+308, leaving column 5 blank.
-                        If Math.Abs(CurrentObservation.Predicted) > ReportSettings.Epsilon And CurrentObservation.Predicted <> -1.7E+308 And CurrentObservation.Interval.StdError <> -1.7E+308 Then
-                            _rowValues(5) = Math.Abs(CurrentObservation.Interval.StdError / CurrentObservation.Predicted) * 100.0#
+                        If Math.Abs(CurrentObservation.ActualY) > ReportSettings.Epsilon And CurrentObservation.ActualY <> -1.7E+308 And CurrentObservation.Pred.Residual <> -1.7E+308 Then
+                            _rowValues(5) = Math.Abs(CurrentObservation.Pred.Residual / CurrentObservation.ActualY) * 100.0#
                             _rowValues(5) = ValueFormatter.FormatValue(_rowValues(5), _options.Fmt(7))
                         End If
 

@@ -37,16 +37,16 @@ Partial Friend NotInheritable Class GroupTableBuilder
             ReDim _rowValues(10)
             _rowValues(1) = _sections(_groupIndex).Labels(1)
             ' MN has its own fixed format. The other statistics use _numberFormat.
-            _rowValues(2) = ValueFormatter.FormatValue(GroupRows(_groupIndex).MN, StringTable.GetString(5586))
-            _rowValues(3) = ValueFormatter.FormatValue(GroupRows(_groupIndex).CL, _numberFormat)
-            _rowValues(4) = ValueFormatter.FormatValue(GroupRows(_groupIndex).CR, _numberFormat)
-            _rowValues(5) = ValueFormatter.FormatValue(GroupRows(_groupIndex).BR, _numberFormat)
-            _rowValues(6) = ValueFormatter.FormatValue(GroupRows(_groupIndex).BL, _numberFormat)
-            _rowValues(7) = ValueFormatter.FormatValue(GroupRows(_groupIndex).MX, _numberFormat)
-            _rowValues(8) = ValueFormatter.FormatValue(GroupRows(_groupIndex).TB0, _numberFormat)
+            _rowValues(2) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Count, StringTable.GetString(5586))
+            _rowValues(3) = ValueFormatter.FormatValue(GroupRows(_groupIndex).MeanCos, _numberFormat)
+            _rowValues(4) = ValueFormatter.FormatValue(GroupRows(_groupIndex).MeanSin, _numberFormat)
+            _rowValues(5) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Cos2, _numberFormat)
+            _rowValues(6) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Sin2, _numberFormat)
+            _rowValues(7) = ValueFormatter.FormatValue(GroupRows(_groupIndex).RBar, _numberFormat)
+            _rowValues(8) = ValueFormatter.FormatValue(GroupRows(_groupIndex).ResultantLength2, _numberFormat)
             ' The angles are held in radians and shown in the unit given by DataType.
-            _rowValues(9) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, GroupRows(_groupIndex).StartAngle, _options.DataType), _numberFormat)
-            _rowValues(10) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, GroupRows(_groupIndex).EndAngle, _options.DataType), _numberFormat)
+            _rowValues(9) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, GroupRows(_groupIndex).MeanDirection, _options.DataType), _numberFormat)
+            _rowValues(10) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, GroupRows(_groupIndex).MeanDirection2, _options.DataType), _numberFormat)
             ReportPrinter.WriteRow(_rowValues(1), _columnSpacing, _rowValues(2), _columnSpacing, _rowValues(3), _columnSpacing, _rowValues(4), _columnSpacing, _rowValues(5), _columnSpacing, _
                 _rowValues(6), _columnSpacing, _rowValues(7), _columnSpacing, _rowValues(8), _columnSpacing, _rowValues(9), _columnSpacing, _rowValues(10), _columnSpacing, _sheet)
             ' Breaks only while groups remain, so no empty page follows the last row.

@@ -34,10 +34,10 @@ Partial Friend NotInheritable Class GroupTableBuilder
 			' The count uses its own fixed pattern, while all four interval values share
 			' FormatPattern.
 			_rowValues(2) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Count, StringTable.GetString(5586))
-			_rowValues(3) = ValueFormatter.FormatValue(GroupRows(_groupIndex).LowerBound1, FormatPattern)
-			_rowValues(4) = ValueFormatter.FormatValue(GroupRows(_groupIndex).UpperBound1, FormatPattern)
-			_rowValues(5) = ValueFormatter.FormatValue(GroupRows(_groupIndex).LowerBound2, FormatPattern)
-			_rowValues(6) = ValueFormatter.FormatValue(GroupRows(_groupIndex).UpperBound2, FormatPattern)
+			_rowValues(3) = ValueFormatter.FormatValue(GroupRows(_groupIndex).VonMisesU2, FormatPattern)
+			_rowValues(4) = ValueFormatter.FormatValue(GroupRows(_groupIndex).VonMisesU2Prob, FormatPattern)
+			_rowValues(5) = ValueFormatter.FormatValue(GroupRows(_groupIndex).BimodalTest, FormatPattern)
+			_rowValues(6) = ValueFormatter.FormatValue(GroupRows(_groupIndex).BimodalProb, FormatPattern)
 
 			ReportPrinter.WriteRow(_rowValues(1), _columnSpacing, _rowValues(2), _columnSpacing, _rowValues(3), _columnSpacing, _rowValues(4), _columnSpacing, _rowValues(5), _columnSpacing, _rowValues(6), _columnSpacing, _rowValues(7), _columnSpacing, _rowValues(8), _columnSpacing, _sheet)
 

@@ -35,13 +35,13 @@ Partial Friend NotInheritable Class GroupTableBuilder
             _rowValues(1) = _sections(_groupIndex).CGLabel(1)
             _rowValues(2) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Count, StringTable.GetString(5586))
             ' Mean direction and its limits are converted from degrees to the chosen unit. The
-            ' MeanLength values below are printed without conversion.
+            ' KappaLimits values below are printed without conversion.
             _rowValues(3) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, GroupRows(_groupIndex).DirectionLimits.Value, _options.DataType), _numberFormat)
             _rowValues(4) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, GroupRows(_groupIndex).DirectionLimits.Lower, _options.DataType), _numberFormat)
             _rowValues(5) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, GroupRows(_groupIndex).DirectionLimits.Upper, _options.DataType), _numberFormat)
-            _rowValues(6) = ValueFormatter.FormatValue(GroupRows(_groupIndex).MeanLength.Value, _numberFormat)
-            _rowValues(7) = ValueFormatter.FormatValue(GroupRows(_groupIndex).MeanLength.Lower, _numberFormat)
-            _rowValues(8) = ValueFormatter.FormatValue(GroupRows(_groupIndex).MeanLength.Upper, _numberFormat)
+            _rowValues(6) = ValueFormatter.FormatValue(GroupRows(_groupIndex).KappaLimits.Value, _numberFormat)
+            _rowValues(7) = ValueFormatter.FormatValue(GroupRows(_groupIndex).KappaLimits.Lower, _numberFormat)
+            _rowValues(8) = ValueFormatter.FormatValue(GroupRows(_groupIndex).KappaLimits.Upper, _numberFormat)
             ReportPrinter.WriteRow(_rowValues(1), _columnSpacing, _rowValues(2), _columnSpacing, _rowValues(3), _columnSpacing, _rowValues(4), _columnSpacing, _rowValues(5), _columnSpacing, _rowValues(6), _columnSpacing, _rowValues(7), _columnSpacing, _rowValues(8), _columnSpacing, _sheet)
             ' A break is made only when more groups remain, so no break follows the last row.
             If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit And _groupIndex < _options.NumGroups Then

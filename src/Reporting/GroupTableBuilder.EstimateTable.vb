@@ -74,7 +74,7 @@ Namespace Reporting
                 _rowValues(1) = _sections(_groupIndex).Values(1)
 
                 '-  Now put in grouping stuff
-                _rowValues(2) = ValueFormatter.FormatValue(GroupRows(_groupIndex).GroupValue, StringTable.GetString(5586))
+                _rowValues(2) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Count, StringTable.GetString(5586))
                 _rowValues(3) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, GroupRows(_groupIndex).Estimate.Value, _options.DataType), _numberFormat)
                 _rowValues(4) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, GroupRows(_groupIndex).Estimate.Lower, _options.DataType), _numberFormat)
                 _rowValues(5) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, GroupRows(_groupIndex).Estimate.Upper, _options.DataType), _numberFormat)
@@ -172,15 +172,15 @@ Namespace Reporting
                 _rowValues(1) = _sections(_groupIndex).Values(1)
 
                 '-  Now put in grouping stuff
-                _rowValues(2) = ValueFormatter.FormatValue(GroupRows(_groupIndex).GroupValue, StringTable.GetString(5586))
+                _rowValues(2) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Count, StringTable.GetString(5586))
                 _rowValues(3) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Kappa, _numberFormat)
                 ' The same value on every row.
                 _rowValues(4) = ValueFormatter.FormatValue(_options.Kappa0, _numberFormat)
                 ' The test value and both probabilities use FormatPattern, not the _numberFormat
                 ' used for the kappas.
-                _rowValues(5) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Test.Value, FormatPattern)
-                _rowValues(6) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Test.Prob1, FormatPattern)
-                _rowValues(7) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Test.Prob2, FormatPattern)
+                _rowValues(5) = ValueFormatter.FormatValue(GroupRows(_groupIndex).WatsonTest.Value, FormatPattern)
+                _rowValues(6) = ValueFormatter.FormatValue(GroupRows(_groupIndex).WatsonTest.Prob1, FormatPattern)
+                _rowValues(7) = ValueFormatter.FormatValue(GroupRows(_groupIndex).WatsonTest.Prob2, FormatPattern)
 
                 ReportPrinter.WriteRow(_rowValues(1), _columnSpacing, _rowValues(2), _columnSpacing, _rowValues(3) _
                               , _columnSpacing, _rowValues(4), _columnSpacing, _rowValues(5) _

@@ -41,12 +41,12 @@ Namespace Reporting
                 ' The count has its own format pattern, while the six test values share
                 ' FormatPattern.
                 _rowValues(2) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Count, StringTable.GetString(5586))
-                _rowValues(3) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Test1Value, FormatPattern)
-                _rowValues(4) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Test1Prob, FormatPattern)
-                _rowValues(5) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Test2Value, FormatPattern)
-                _rowValues(6) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Test2Prob, FormatPattern)
-                _rowValues(7) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Test3Value, FormatPattern)
-                _rowValues(8) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Test3Prob, FormatPattern)
+                _rowValues(3) = ValueFormatter.FormatValue(GroupRows(_groupIndex).RayleighZ, FormatPattern)
+                _rowValues(4) = ValueFormatter.FormatValue(GroupRows(_groupIndex).RayleighZProb, FormatPattern)
+                _rowValues(5) = ValueFormatter.FormatValue(GroupRows(_groupIndex).KuiperV, FormatPattern)
+                _rowValues(6) = ValueFormatter.FormatValue(GroupRows(_groupIndex).KuiperProb, FormatPattern)
+                _rowValues(7) = ValueFormatter.FormatValue(GroupRows(_groupIndex).WatsonU2, FormatPattern)
+                _rowValues(8) = ValueFormatter.FormatValue(GroupRows(_groupIndex).WatsonU2Prob, FormatPattern)
                 Call ReportPrinter.WriteRow(_rowValues(1), _columnSpacing, _rowValues(2), _columnSpacing, _rowValues(3), _columnSpacing, _rowValues(4), _columnSpacing, _rowValues(5), _columnSpacing, _rowValues(6), _columnSpacing, _rowValues(7), _columnSpacing, _rowValues(8), _columnSpacing, _sheet)
                 ' A break happens only while groups remain, so no page is started after the last
                 ' row.

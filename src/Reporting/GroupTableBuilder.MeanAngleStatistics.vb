@@ -37,10 +37,10 @@ Namespace Reporting
                 _rowValues(3) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, GroupRows(_groupIndex).MeanAngle.Value, _options.DataType), _numberFormat)
                 ' The reference angle comes from Theta0, so it is the same on every row.
                 _rowValues(4) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(0, _options.Theta0, _options.DataType), _numberFormat)
-                _rowValues(5) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Statistic1.Value, FormatPattern)
-                _rowValues(6) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Statistic2.Value, FormatPattern)
-                _rowValues(7) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Statistic3.Value, FormatPattern)
-                _rowValues(8) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Statistic4.Value, FormatPattern)
+                _rowValues(5) = ValueFormatter.FormatValue(GroupRows(_groupIndex).ConcentrationTest.Value, FormatPattern)
+                _rowValues(6) = ValueFormatter.FormatValue(GroupRows(_groupIndex).LinearTest.Value, FormatPattern)
+                _rowValues(7) = ValueFormatter.FormatValue(GroupRows(_groupIndex).ZTest.Value, FormatPattern)
+                _rowValues(8) = ValueFormatter.FormatValue(GroupRows(_groupIndex).RayleighTest.Value, FormatPattern)
                 ReportPrinter.WriteRow(_rowValues(1), _columnSpacing, _rowValues(2), _columnSpacing, _rowValues(3), _columnSpacing, _rowValues(4), _columnSpacing, _rowValues(5), _columnSpacing, _rowValues(6), _columnSpacing, _rowValues(7), _columnSpacing, _rowValues(8), _columnSpacing, _sheet)
 
                 ' If there is not enough room for more lines, start a new page.

@@ -54,10 +54,10 @@ Partial Friend NotInheritable Class GroupTableBuilder
             _rowValues(3) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, GroupRows(_groupIndex).MeanAngle.Value, _options.DataType), _numberFormat)
             ' The reference angle comes from the options, so it is the same on every row.
             _rowValues(4) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(0, _options.Theta0, _options.DataType), _numberFormat)
-            _rowValues(5) = ValueFormatter.FormatValue(GroupRows(_groupIndex).FirstTest.Prob, FormatPattern)
-            _rowValues(6) = ValueFormatter.FormatValue(GroupRows(_groupIndex).SecondTest.Prob, FormatPattern)
-            _rowValues(7) = ValueFormatter.FormatValue(GroupRows(_groupIndex).ThirdTest.Prob, FormatPattern)
-            _rowValues(8) = ValueFormatter.FormatValue(GroupRows(_groupIndex).FourthTest.Prob, FormatPattern)
+            _rowValues(5) = ValueFormatter.FormatValue(GroupRows(_groupIndex).ConcentrationTest.Prob, FormatPattern)
+            _rowValues(6) = ValueFormatter.FormatValue(GroupRows(_groupIndex).LinearTest.Prob, FormatPattern)
+            _rowValues(7) = ValueFormatter.FormatValue(GroupRows(_groupIndex).ZTest.Prob, FormatPattern)
+            _rowValues(8) = ValueFormatter.FormatValue(GroupRows(_groupIndex).RayleighTest.Prob, FormatPattern)
             ReportPrinter.WriteRow(_rowValues(1), _columnSpacing, _rowValues(2), _columnSpacing, _rowValues(3), _columnSpacing,
                               _rowValues(4), _columnSpacing, _rowValues(5), _columnSpacing, _rowValues(6), _columnSpacing, _rowValues(7), _columnSpacing, _rowValues(8), _columnSpacing, _sheet)
 

@@ -352,12 +352,8 @@ Partial Friend NotInheritable Class PoissonModels
 
     ''' <summary>
     ''' The statistics of one group of angles that RoseStatistics.ComputeRoseStatistics fills; the
-    ''' rose report's tables (GroupTableBuilder) read them under the names of their columns: the
-    ''' count, the mean direction's limits (Estimate, MeanAngle) and the concentration's
-    ''' (MeanLength), the tests of uniformity (Rayleigh, Kuiper, Watson), of the von Mises fit
-    ''' (Watson, bimodality), of the hypothesized direction (Statistic1-4, FirstTest-FourthTest)
-    ''' and of the hypothesized concentration (Test), the trigonometric moments (CL, CR, BR, BL,
-    ''' MX, TB0, StartAngle, EndAngle).
+    ''' rose report's tables (GroupTableBuilder) read the mean direction's limits also as Estimate
+    ''' and MeanAngle.
     ''' </summary>
     <Serializable()> Public Structure GroupStatistics
         Dim Angle1 As Double
@@ -421,16 +417,6 @@ Partial Friend NotInheritable Class PoissonModels
         Dim WatsonU2 As Double
         Dim WatsonU2Prob As Double
         Dim ZTest As TestResultType
-        ReadOnly Property GroupValue As Double
-            Get
-                Return Count
-            End Get
-        End Property
-        ReadOnly Property MN As Double
-            Get
-                Return Count
-            End Get
-        End Property
         ReadOnly Property Estimate As ConfidenceLimits.ConLimType
             Get
                 Return DirectionLimits
@@ -439,146 +425,6 @@ Partial Friend NotInheritable Class PoissonModels
         ReadOnly Property MeanAngle As ConfidenceLimits.ConLimType
             Get
                 Return DirectionLimits
-            End Get
-        End Property
-        ReadOnly Property MeanLength As ConfidenceLimits.ConLimType
-            Get
-                Return KappaLimits
-            End Get
-        End Property
-        ReadOnly Property Test As TestResultType
-            Get
-                Return WatsonTest
-            End Get
-        End Property
-        ReadOnly Property Statistic1 As TestResultType
-            Get
-                Return ConcentrationTest
-            End Get
-        End Property
-        ReadOnly Property FirstTest As TestResultType
-            Get
-                Return ConcentrationTest
-            End Get
-        End Property
-        ReadOnly Property Statistic2 As TestResultType
-            Get
-                Return LinearTest
-            End Get
-        End Property
-        ReadOnly Property SecondTest As TestResultType
-            Get
-                Return LinearTest
-            End Get
-        End Property
-        ReadOnly Property Statistic3 As TestResultType
-            Get
-                Return ZTest
-            End Get
-        End Property
-        ReadOnly Property ThirdTest As TestResultType
-            Get
-                Return ZTest
-            End Get
-        End Property
-        ReadOnly Property Statistic4 As TestResultType
-            Get
-                Return RayleighTest
-            End Get
-        End Property
-        ReadOnly Property FourthTest As TestResultType
-            Get
-                Return RayleighTest
-            End Get
-        End Property
-        ReadOnly Property Test1Value As Double
-            Get
-                Return RayleighZ
-            End Get
-        End Property
-        ReadOnly Property Test1Prob As Double
-            Get
-                Return RayleighZProb
-            End Get
-        End Property
-        ReadOnly Property Test2Value As Double
-            Get
-                Return KuiperV
-            End Get
-        End Property
-        ReadOnly Property Test2Prob As Double
-            Get
-                Return KuiperProb
-            End Get
-        End Property
-        ReadOnly Property Test3Value As Double
-            Get
-                Return WatsonU2
-            End Get
-        End Property
-        ReadOnly Property Test3Prob As Double
-            Get
-                Return WatsonU2Prob
-            End Get
-        End Property
-        ReadOnly Property LowerBound1 As Double
-            Get
-                Return VonMisesU2
-            End Get
-        End Property
-        ReadOnly Property UpperBound1 As Double
-            Get
-                Return VonMisesU2Prob
-            End Get
-        End Property
-        ReadOnly Property LowerBound2 As Double
-            Get
-                Return BimodalTest
-            End Get
-        End Property
-        ReadOnly Property UpperBound2 As Double
-            Get
-                Return BimodalProb
-            End Get
-        End Property
-        ReadOnly Property CL As Double
-            Get
-                Return MeanCos
-            End Get
-        End Property
-        ReadOnly Property CR As Double
-            Get
-                Return MeanSin
-            End Get
-        End Property
-        ReadOnly Property BR As Double
-            Get
-                Return Cos2
-            End Get
-        End Property
-        ReadOnly Property BL As Double
-            Get
-                Return Sin2
-            End Get
-        End Property
-        ReadOnly Property MX As Double
-            Get
-                Return RBar
-            End Get
-        End Property
-        ReadOnly Property TB0 As Double
-            Get
-                Return ResultantLength2
-            End Get
-        End Property
-        ReadOnly Property StartAngle As Double
-            Get
-                Return MeanDirection
-            End Get
-        End Property
-        ReadOnly Property EndAngle As Double
-            Get
-                Return MeanDirection2
             End Get
         End Property
     End Structure
@@ -672,23 +518,7 @@ Partial Friend NotInheritable Class PoissonModels
                 Return ActualY
             End Get
         End Property
-        ' ReportBuilder5 reads the response as Predicted and Other, the design row as A16 and
-        ' Observation, and the fit as Diag and RawRowData.
-        ReadOnly Property Predicted As Double
-            Get
-                Return ActualY
-            End Get
-        End Property
-        ReadOnly Property Other As Double
-            Get
-                Return ActualY
-            End Get
-        End Property
-        ReadOnly Property A16 As MLObsType
-            Get
-                Return Obs
-            End Get
-        End Property
+        ' ReportBuilder5 reads the design row as Observation and the fit as Diag.
         ReadOnly Property Observation As MLObsType
             Get
                 Return Obs
@@ -699,17 +529,7 @@ Partial Friend NotInheritable Class PoissonModels
                 Return Pred
             End Get
         End Property
-        ReadOnly Property RawRowData As RowFitType
-            Get
-                Return Pred
-            End Get
-        End Property
         ReadOnly Property ActualValue As Double
-            Get
-                Return ActualY
-            End Get
-        End Property
-        ReadOnly Property Result As Double
             Get
                 Return ActualY
             End Get
@@ -739,19 +559,9 @@ Partial Friend NotInheritable Class PoissonModels
                 Return Obs
             End Get
         End Property
-        ReadOnly Property Interval As RowFitType
-            Get
-                Return Pred
-            End Get
-        End Property
         ReadOnly Property Fit As RowFitType
             Get
                 Return Pred
-            End Get
-        End Property
-        ReadOnly Property Probability As Double
-            Get
-                Return RobustWeight
             End Get
         End Property
     End Structure
@@ -759,7 +569,7 @@ Partial Friend NotInheritable Class PoissonModels
     ''' <summary>
     ''' A row of the censored regression: its count (Censor, read as Freq and Frequency) and its
     ''' status, 0 right-censored, 1 failure, 2 left- and 3 interval-censored (CensorStatus, read as
-    ''' CensorType, CensorCode and SubjectFlag).
+    ''' CensorType and CensorCode).
     ''' </summary>
     <Serializable()> Public Structure ObservationRow
         Dim Censor As Double
@@ -773,11 +583,6 @@ Partial Friend NotInheritable Class PoissonModels
             End Get
         End Property
         ReadOnly Property CensorCode As Integer
-            Get
-                Return CensorStatus
-            End Get
-        End Property
-        ReadOnly Property SubjectFlag As Integer
             Get
                 Return CensorStatus
             End Get
@@ -1011,11 +816,6 @@ Partial Friend NotInheritable Class PoissonModels
                 Return StdResidual
             End Get
         End Property
-        ReadOnly Property Observed As Double
-            Get
-                Return StdResidual
-            End Get
-        End Property
         ReadOnly Property DFBet As Double()
             Get
                 Return DfBetas
@@ -1026,49 +826,9 @@ Partial Friend NotInheritable Class PoissonModels
                 Return Yhat
             End Get
         End Property
-        ReadOnly Property Sres As Double
-            Get
-                Return Yhat
-            End Get
-        End Property
-        ReadOnly Property ZPred As Double
-            Get
-                Return Yhat
-            End Get
-        End Property
         ReadOnly Property Res As Double
             Get
                 Return Residual
-            End Get
-        End Property
-        ReadOnly Property SE As Double
-            Get
-                Return Residual
-            End Get
-        End Property
-        ReadOnly Property StdError As Double
-            Get
-                Return Residual
-            End Get
-        End Property
-        ReadOnly Property RStud As Double
-            Get
-                Return Residual
-            End Get
-        End Property
-        ReadOnly Property Pred As Double
-            Get
-                Return Residual
-            End Get
-        End Property
-        ReadOnly Property BaselineTerm As ConfidenceLimits.ConLimType
-            Get
-                Return MeanLimits
-            End Get
-        End Property
-        ReadOnly Property AlternateBounds As ConfidenceLimits.ConLimType
-            Get
-                Return PredLimits
             End Get
         End Property
         ReadOnly Property StudRes As Double
@@ -1086,19 +846,9 @@ Partial Friend NotInheritable Class PoissonModels
                 Return RStudent
             End Get
         End Property
-        ReadOnly Property IMCorr As Double
-            Get
-                Return Leverage
-            End Get
-        End Property
         ReadOnly Property DFits As Double
             Get
                 Return Dffits
-            End Get
-        End Property
-        ReadOnly Property DFBeta As Double
-            Get
-                Return CovRatio
             End Get
         End Property
         ReadOnly Property CookD As Double

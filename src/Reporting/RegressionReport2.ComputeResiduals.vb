@@ -44,29 +44,29 @@ Partial Friend NotInheritable Class RegressionReport2
                 ProgressReporter.DoEvents()
                 NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(570922) + CStr(Math.Abs(_rowUsedValue)))
             End If '_rowIndex Mod 200 = 0
-            If _currentRow.Actual <> -1.7E+308 And _currentRow.Interval.Residual <> -1.7E+308 Then
+            If _currentRow.Actual <> -1.7E+308 And _currentRow.Pred.Residual <> -1.7E+308 Then
                 ' The percent-error denominator falls back from actual to predicted, and then to
                 ' the raw residual when both are near zero.
                 If Math.Abs(_currentRow.Actual) > ReportSettings.Epsilon Then
-                    _analysis.AAPError = _analysis.AAPError + Math.Abs(_currentRow.Interval.Residual / _currentRow.Actual)
+                    _analysis.AAPError = _analysis.AAPError + Math.Abs(_currentRow.Pred.Residual / _currentRow.Actual)
                     _analysis.AAPErrorN = _analysis.AAPErrorN + 1
-                ElseIf Math.Abs(_currentRow.Interval.Predicted) > ReportSettings.Epsilon Then
-                    _analysis.AAPError = _analysis.AAPError + Math.Abs(_currentRow.Interval.Residual / _currentRow.Interval.Predicted)
+                ElseIf Math.Abs(_currentRow.Pred.Predicted) > ReportSettings.Epsilon Then
+                    _analysis.AAPError = _analysis.AAPError + Math.Abs(_currentRow.Pred.Residual / _currentRow.Pred.Predicted)
                     _analysis.AAPErrorN = _analysis.AAPErrorN + 1
                 Else
-                    _analysis.AAPError = _analysis.AAPError + Math.Abs(_currentRow.Interval.Residual)
+                    _analysis.AAPError = _analysis.AAPError + Math.Abs(_currentRow.Pred.Residual)
                     _analysis.AAPErrorN = _analysis.AAPErrorN + 1
                 End If 'If Math.Abs(_currentRow.Actual) > ReportSettings.Epsilon
-                If _currentRow.Interval.Residual <> -1.7E+308 Then
-                    _sumSquaredResiduals = _sumSquaredResiduals + (_currentRow.Interval.Residual ^ 2)
+                If _currentRow.Pred.Residual <> -1.7E+308 Then
+                    _sumSquaredResiduals = _sumSquaredResiduals + (_currentRow.Pred.Residual ^ 2)
                     If _previousYValue <> -1.7E+308 Then
-                        _sumSquaredDiffs = _sumSquaredDiffs + (_currentRow.Interval.Residual - _previousYValue) ^ 2
+                        _sumSquaredDiffs = _sumSquaredDiffs + (_currentRow.Pred.Residual - _previousYValue) ^ 2
                     End If '_previousYValue <> -1.7E+308
-                    _previousYValue = _currentRow.Interval.Residual  'Used for the Durbin-Watson computations
+                    _previousYValue = _currentRow.Pred.Residual  'Used for the Durbin-Watson computations
                     _analysis.NumNoMissResid = _analysis.NumNoMissResid + 1
                     ' Residuals are packed from index 1 with no gaps, so their count equals
                     ' NumNoMissResid.
-                    _analysis.A.Resid(_analysis.NumNoMissResid) = _currentRow.Interval.Residual
+                    _analysis.A.Resid(_analysis.NumNoMissResid) = _currentRow.Pred.Residual
                 End If '_currentRow.Interval.Residual <> -1.7E+308
             ElseIf _analysis.DfBetasFlag = 1 Then
                 For _betaIndex = 1 To _analysis.NAX1
@@ -79,17 +79,17 @@ Partial Friend NotInheritable Class RegressionReport2
                     If _analysis.S.SV(_currentIndex).Active = 1 Then
                         Select Case _currentIndex
                             Case 1
-                                CellWriter.AddWeighted(_currentRow.Interval.Predicted, _rowUsedValue, _analysis.S.SV(_currentIndex).FCol)
+                                CellWriter.AddWeighted(_currentRow.Pred.Predicted, _rowUsedValue, _analysis.S.SV(_currentIndex).FCol)
                             Case 2
-                                CellWriter.AddWeighted(_currentRow.Interval.Residual, _rowUsedValue, _analysis.S.SV(_currentIndex).FCol)
+                                CellWriter.AddWeighted(_currentRow.Pred.Residual, _rowUsedValue, _analysis.S.SV(_currentIndex).FCol)
                             Case 4
-                                CellWriter.AddWeighted(_currentRow.Interval.BaselineTerm.Lower, _rowUsedValue, _analysis.S.SV(_currentIndex).FCol)
+                                CellWriter.AddWeighted(_currentRow.Pred.MeanLimits.Lower, _rowUsedValue, _analysis.S.SV(_currentIndex).FCol)
                             Case 5
-                                CellWriter.AddWeighted(_currentRow.Interval.BaselineTerm.Upper, _rowUsedValue, _analysis.S.SV(_currentIndex).FCol)
+                                CellWriter.AddWeighted(_currentRow.Pred.MeanLimits.Upper, _rowUsedValue, _analysis.S.SV(_currentIndex).FCol)
                             Case 7
-                                CellWriter.AddWeighted(_currentRow.Interval.AlternateBounds.Lower, _rowUsedValue, _analysis.S.SV(_currentIndex).FCol)
+                                CellWriter.AddWeighted(_currentRow.Pred.PredLimits.Lower, _rowUsedValue, _analysis.S.SV(_currentIndex).FCol)
                             Case 8
-                                CellWriter.AddWeighted(_currentRow.Interval.AlternateBounds.Upper, _rowUsedValue, _analysis.S.SV(_currentIndex).FCol)
+                                CellWriter.AddWeighted(_currentRow.Pred.PredLimits.Upper, _rowUsedValue, _analysis.S.SV(_currentIndex).FCol)
                         End Select '_currentIndex
                     End If
                 Next _currentIndex

@@ -109,10 +109,10 @@ Namespace Reporting
                             ' Only the magnitude of the row-used value is printed.
                             _rowValues(1) = Abs(_rowUsedValue)
                             _rowValues(2) = ValueFormatter.FormatValue(_currentRow.Actual, _analysis.FmtY)
-                            _rowValues(3) = ValueFormatter.FormatValue(_currentRow.Interval.Predicted, _analysis.FmtY)
-                            _rowValues(4) = ValueFormatter.FormatValue(_currentRow.Interval.BaselineTerm.SE, _analysis.FmtY)
-                            _rowValues(5) = ValueFormatter.FormatValue(_currentRow.Interval.BaselineTerm.Lower, _analysis.FmtY)
-                            _rowValues(6) = ValueFormatter.FormatValue(_currentRow.Interval.BaselineTerm.Upper, _analysis.FmtY)
+                            _rowValues(3) = ValueFormatter.FormatValue(_currentRow.Pred.Predicted, _analysis.FmtY)
+                            _rowValues(4) = ValueFormatter.FormatValue(_currentRow.Pred.MeanLimits.SE, _analysis.FmtY)
+                            _rowValues(5) = ValueFormatter.FormatValue(_currentRow.Pred.MeanLimits.Lower, _analysis.FmtY)
+                            _rowValues(6) = ValueFormatter.FormatValue(_currentRow.Pred.MeanLimits.Upper, _analysis.FmtY)
 
                             ReportPrinter.Invoke(_rowValues(1), _zeroIndex, _rowValues(2), _zeroIndex, _rowValues(3), _zeroIndex, _rowValues(4), _zeroIndex, _rowValues(5), _zeroIndex, _rowValues(6), _zeroIndex, _printTarget)
                         End If
@@ -126,10 +126,10 @@ Namespace Reporting
 
                             _rowValues(1) = Abs(_rowUsedValue)
                             _rowValues(2) = ValueFormatter.FormatValue(_currentRow.Actual, _analysis.FmtY)
-                            _rowValues(3) = ValueFormatter.FormatValue(_currentRow.Interval.Predicted, _analysis.FmtY)
-                            _rowValues(4) = ValueFormatter.FormatValue(_currentRow.Interval.AlternateBounds.SE, _analysis.FmtY)
-                            _rowValues(5) = ValueFormatter.FormatValue(_currentRow.Interval.AlternateBounds.Lower, _analysis.FmtY)
-                            _rowValues(6) = ValueFormatter.FormatValue(_currentRow.Interval.AlternateBounds.Upper, _analysis.FmtY)
+                            _rowValues(3) = ValueFormatter.FormatValue(_currentRow.Pred.Predicted, _analysis.FmtY)
+                            _rowValues(4) = ValueFormatter.FormatValue(_currentRow.Pred.PredLimits.SE, _analysis.FmtY)
+                            _rowValues(5) = ValueFormatter.FormatValue(_currentRow.Pred.PredLimits.Lower, _analysis.FmtY)
+                            _rowValues(6) = ValueFormatter.FormatValue(_currentRow.Pred.PredLimits.Upper, _analysis.FmtY)
                             ReportPrinter.Invoke(_rowValues(1), _zeroIndex, _rowValues(2), _zeroIndex, _rowValues(3), _zeroIndex, _rowValues(4), _zeroIndex, _rowValues(5), _zeroIndex, _rowValues(6), _zeroIndex, _printTarget)
                         End If
                     Case 3
@@ -142,15 +142,15 @@ Namespace Reporting
 
                             _rowValues(1) = Abs(_rowUsedValue)
                             _rowValues(2) = ValueFormatter.FormatValue(_currentRow.Actual, _analysis.FmtY)
-                            _rowValues(3) = ValueFormatter.FormatValue(_currentRow.Interval.Predicted, _analysis.FmtY)
-                            _rowValues(4) = ValueFormatter.FormatValue(_currentRow.Interval.StdError, _analysis.FmtY)
+                            _rowValues(3) = ValueFormatter.FormatValue(_currentRow.Pred.Predicted, _analysis.FmtY)
+                            _rowValues(4) = ValueFormatter.FormatValue(_currentRow.Pred.Residual, _analysis.FmtY)
 
                             ' The coefficient of variation is computed only when Actual is not
                             ' within Epsilon of zero and neither value is the -1.7E+308 marker.
-                            ' Otherwise slot 5 stays empty. For example, StdError 2 and Actual 50
+                            ' Otherwise slot 5 stays empty. For example, Residual 2 and Actual 50
                             ' give 4.
-                            If Abs(_currentRow.Actual) > ReportSettings.Epsilon And _currentRow.Actual <> -1.7E+308 And _currentRow.Interval.StdError <> -1.7E+308 Then
-                                _rowValues(5) = Abs(_currentRow.Interval.StdError / _currentRow.Actual) * 100 '      CV
+                            If Abs(_currentRow.Actual) > ReportSettings.Epsilon And _currentRow.Actual <> -1.7E+308 And _currentRow.Pred.Residual <> -1.7E+308 Then
+                                _rowValues(5) = Abs(_currentRow.Pred.Residual / _currentRow.Actual) * 100 '      CV
                                 _rowValues(5) = ValueFormatter.FormatValue(_rowValues(5), _analysis.FmtT)
                             End If
                             ReportPrinter.Invoke(_rowValues(1), _zeroIndex, _rowValues(2), _zeroIndex, _rowValues(3), _zeroIndex, _rowValues(4), _zeroIndex, _rowValues(5), _zeroIndex, _rowValues(6), _zeroIndex, _printTarget)

@@ -128,10 +128,10 @@ Namespace Reporting
                             ' Lag plot: the point is skipped when either the previous or the
                             ' current studentized residual is missing, so the first valid row
                             ' never gives a point.
-                            If (Not _previousXValue = -1.7E+308 And Not _currentRow.Interval.RStud = -1.7E+308) Then
+                            If (Not _previousXValue = -1.7E+308 And Not _currentRow.Pred.Residual = -1.7E+308) Then
                                 NumArray += 1
                                 With XArray(NumArray)
-                                    .Y = _currentRow.Interval.RStud
+                                    .Y = _currentRow.Pred.Residual
                                     .X = _previousXValue
                                     .Group = 1
                                     .W = 1
@@ -141,12 +141,12 @@ Namespace Reporting
                             End If
                             ' The lag moves on even when the current value is missing, so the row
                             ' after a missing residual is skipped as well.
-                            _previousXValue = _currentRow.Interval.RStud
+                            _previousXValue = _currentRow.Pred.Residual
 
                         Case 2
                             NumArray += 1
                             With XArray(NumArray)
-                                .Y = _currentRow.Interval.RStud
+                                .Y = _currentRow.Pred.Residual
                                 ' X is the loop position R, not the data row Z, so rows left out
                                 ' of the fit leave gaps on the axis.
                                 .X = R 'Row Number
@@ -159,8 +159,8 @@ Namespace Reporting
                         Case 4
                             NumArray += 1
                             With XArray(NumArray)
-                                .Y = _currentRow.Interval.RStud
-                                .X = _currentRow.Interval.Predicted
+                                .Y = _currentRow.Pred.Residual
+                                .X = _currentRow.Pred.Predicted
                                 .Group = 1
                                 .W = 1
                                 .F = 1
@@ -170,7 +170,7 @@ Namespace Reporting
                         Case 5
                             NumArray += 1
                             With XArray(NumArray)
-                                .Y = _currentRow.Interval.RStud
+                                .Y = _currentRow.Pred.Residual
                                 .X = _currentRow.DesignColumns.Xd(G1)
                                 .Group = 1
                                 .W = 1

@@ -152,9 +152,9 @@ Partial Friend NotInheritable Class ReportBuilder11
                         ' This plots each predicted value against the previous used row's value.
                         ' The first row, and any row right after a missing one, has no predecessor
                         ' and is skipped.
-                        If _intervalWidth <> -1.7E+308 And _currentRecord.Interval.pry <> -1.7E+308 Then
+                        If _intervalWidth <> -1.7E+308 And _currentRecord.Pred.pry <> -1.7E+308 Then
                             Q = Q + 1
-                            XData(Q).Y = _currentRecord.Interval.pry
+                            XData(Q).Y = _currentRecord.Pred.pry
                             XData(Q).X = _intervalWidth
                             XData(Q).Group = 1
                             XData(Q).W = 1.0#
@@ -163,10 +163,10 @@ Partial Friend NotInheritable Class ReportBuilder11
                         End If
                         ' Updated even when no point was added, so a missing value breaks the
                         ' chain for the next row.
-                        _intervalWidth = _currentRecord.Interval.pry
+                        _intervalWidth = _currentRecord.Pred.pry
                     Case 2
                         Q = Q + 1
-                        XData(Q).Y = _currentRecord.Interval.pry
+                        XData(Q).Y = _currentRecord.Pred.pry
                         XData(Q).X = Rw
                         XData(Q).Group = 1
                         XData(Q).W = 1.0#
@@ -174,10 +174,10 @@ Partial Friend NotInheritable Class ReportBuilder11
                         XData(Q).Text = Rw.ToString
                     Case 3
                         ' Only rows whose cd is above _axisLength are plotted.
-                        If _currentRecord.Interval.cd > _axisLength Then
+                        If _currentRecord.Pred.cd > _axisLength Then
                             Q = Q + 1
-                            XData(Q).Y = _currentRecord.Interval.RStudent
-                            XData(Q).X = _currentRecord.Interval.cd
+                            XData(Q).Y = _currentRecord.Pred.RStudent
+                            XData(Q).X = _currentRecord.Pred.cd
                             XData(Q).Group = 1
                             XData(Q).W = 1.0#
                             XData(Q).F = 1.0#
@@ -185,24 +185,24 @@ Partial Friend NotInheritable Class ReportBuilder11
                         End If
                     Case 4
                         Q = Q + 1
-                        XData(Q).Y = _currentRecord.Interval.pry
-                        XData(Q).X = _currentRecord.Interval.cv
+                        XData(Q).Y = _currentRecord.Pred.pry
+                        XData(Q).X = _currentRecord.Pred.cv
                         XData(Q).Group = 1
                         XData(Q).W = 1.0#
                         XData(Q).F = 1.0#
                         XData(Q).Text = Rw.ToString
                     Case 5
                         Q = Q + 1
-                        XData(Q).Y = _currentRecord.Interval.pry
+                        XData(Q).Y = _currentRecord.Pred.pry
                         XData(Q).X = _currentRecord.X.Xd(TmpNum)
                         XData(Q).Group = 1
                         XData(Q).W = 1.0#
                         XData(Q).F = 1.0#
                         XData(Q).Text = Rw.ToString
                     Case 6
-                        If _currentRecord.Interval.cd > _axisLength Then
+                        If _currentRecord.Pred.cd > _axisLength Then
                             Q = Q + 1
-                            XData(Q).Y = _currentRecord.Interval.RStudent
+                            XData(Q).Y = _currentRecord.Pred.RStudent
                             XData(Q).X = _currentRecord.X.Xd(TmpNum)
                             XData(Q).Group = 1
                             XData(Q).W = 1.0#
@@ -215,7 +215,7 @@ Partial Friend NotInheritable Class ReportBuilder11
                         XData(Q).X = _currentRecord.X.Xd(TmpNum)
                         ' Adds this term's contribution to pry. For example, pry 2.5, Beta 0.4 and
                         ' X 10 give Y = 2.5 + 4 = 6.5.
-                        XData(Q).Y = _currentRecord.Interval.pry + _regressionResult.Mat.Beta(TmpNum) * XData(Q).X
+                        XData(Q).Y = _currentRecord.Pred.pry + _regressionResult.Mat.Beta(TmpNum) * XData(Q).X
                         XData(Q).Group = 1
                         XData(Q).W = 1.0#
                         XData(Q).F = 1.0#

@@ -105,10 +105,10 @@ Partial Friend NotInheritable Class ReportBuilder11
                         ' The row number is printed without its sign.
                         _rowValues(1) = Math.Abs(_columnOffset)
                         _rowValues(2) = ValueFormatter.FormatValue(_currentRecord.XValue, _regressionResult.Fmt(14))
-                        _rowValues(3) = ValueFormatter.FormatValue(_currentRecord.Interval.Estimate, _regressionResult.Fmt(14))
-                        _rowValues(4) = ValueFormatter.FormatValue(_currentRecord.Interval.BaselineTerm.SE, _regressionResult.Fmt(11))
-                        _rowValues(5) = ValueFormatter.FormatValue(_currentRecord.Interval.BaselineTerm.Lower, _regressionResult.Fmt(14))
-                        _rowValues(6) = ValueFormatter.FormatValue(_currentRecord.Interval.BaselineTerm.Upper, _regressionResult.Fmt(14))
+                        _rowValues(3) = ValueFormatter.FormatValue(_currentRecord.Pred.Estimate, _regressionResult.Fmt(14))
+                        _rowValues(4) = ValueFormatter.FormatValue(_currentRecord.Pred.MeanLimits.SE, _regressionResult.Fmt(11))
+                        _rowValues(5) = ValueFormatter.FormatValue(_currentRecord.Pred.MeanLimits.Lower, _regressionResult.Fmt(14))
+                        _rowValues(6) = ValueFormatter.FormatValue(_currentRecord.Pred.MeanLimits.Upper, _regressionResult.Fmt(14))
                         ReportPrinter.Invoke(_rowValues(1), _zeroIndex, _rowValues(2), _zeroIndex, _rowValues(3), _zeroIndex, _rowValues(4), _zeroIndex, _rowValues(5), _zeroIndex, _rowValues(6), _zeroIndex, _header)
 
                     End If
@@ -137,10 +137,10 @@ Partial Friend NotInheritable Class ReportBuilder11
                         _lineCount = _lineCount + 1
                         _rowValues(1) = Math.Abs(_columnOffset)
                         _rowValues(2) = ValueFormatter.FormatValue(_currentRecord.XValue, _regressionResult.Fmt(14))
-                        _rowValues(3) = ValueFormatter.FormatValue(_currentRecord.Interval.Estimate, _regressionResult.Fmt(14))
-                        _rowValues(4) = ValueFormatter.FormatValue(_currentRecord.Interval.AlternateBounds.SE, _regressionResult.Fmt(11))
-                        _rowValues(5) = ValueFormatter.FormatValue(_currentRecord.Interval.AlternateBounds.Lower, _regressionResult.Fmt(14))
-                        _rowValues(6) = ValueFormatter.FormatValue(_currentRecord.Interval.AlternateBounds.Upper, _regressionResult.Fmt(14))
+                        _rowValues(3) = ValueFormatter.FormatValue(_currentRecord.Pred.Estimate, _regressionResult.Fmt(14))
+                        _rowValues(4) = ValueFormatter.FormatValue(_currentRecord.Pred.PredLimits.SE, _regressionResult.Fmt(11))
+                        _rowValues(5) = ValueFormatter.FormatValue(_currentRecord.Pred.PredLimits.Lower, _regressionResult.Fmt(14))
+                        _rowValues(6) = ValueFormatter.FormatValue(_currentRecord.Pred.PredLimits.Upper, _regressionResult.Fmt(14))
                         ReportPrinter.Invoke(_rowValues(1), _zeroIndex, _rowValues(2), _zeroIndex, _rowValues(3), _zeroIndex, _rowValues(4), _zeroIndex, _rowValues(5), _zeroIndex, _rowValues(6), _zeroIndex, _header)
 
                     End If
@@ -168,20 +168,20 @@ Partial Friend NotInheritable Class ReportBuilder11
                         _lineCount = _lineCount + 1
                         _rowValues(1) = Math.Abs(_columnOffset)
                         _rowValues(2) = ValueFormatter.FormatValue(_currentRecord.XValue, _regressionResult.Fmt(14))
-                        _rowValues(3) = ValueFormatter.FormatValue(_currentRecord.Interval.Estimate, _regressionResult.Fmt(14))
-                        _rowValues(4) = ValueFormatter.FormatValue(_currentRecord.Interval.Residual, _regressionResult.Fmt(14))
+                        _rowValues(3) = ValueFormatter.FormatValue(_currentRecord.Pred.Estimate, _regressionResult.Fmt(14))
+                        _rowValues(4) = ValueFormatter.FormatValue(_currentRecord.Pred.Residual, _regressionResult.Fmt(14))
                         ' The standard deviation is printed only for a variance of zero or more; a
                         ' negative variance leaves the cell empty.
-                        If _currentRecord.Interval.Variance >= 0.0 Then
-                            _rowValues(6) = ValueFormatter.FormatValue(Math.Sqrt(Math.Abs(_currentRecord.Interval.Variance)), _regressionResult.Fmt(6))
+                        If _currentRecord.Pred.Variance >= 0.0 Then
+                            _rowValues(6) = ValueFormatter.FormatValue(Math.Sqrt(Math.Abs(_currentRecord.Pred.Variance)), _regressionResult.Fmt(6))
                         End If
                         ' Percent error is |residual / X| * 100, e.g. residual -2 and X 40 give 5.
                         ' An X within Epsilon of zero, or either value equal to -1.7E+308, leaves
                         ' the cell empty.
-                        If Math.Abs(_currentRecord.XValue) > ReportSettings.Epsilon And _currentRecord.XValue <> -1.7E+308 And _currentRecord.Interval.Residual <> -1.7E+308 Then
+                        If Math.Abs(_currentRecord.XValue) > ReportSettings.Epsilon And _currentRecord.XValue <> -1.7E+308 And _currentRecord.Pred.Residual <> -1.7E+308 Then
                             ' This cell holds the raw percentage first and is then replaced by its
                             ' formatted text.
-                            _rowValues(5) = Math.Abs(_currentRecord.Interval.Residual / _currentRecord.XValue) * 100.0
+                            _rowValues(5) = Math.Abs(_currentRecord.Pred.Residual / _currentRecord.XValue) * 100.0
                             _rowValues(5) = ValueFormatter.FormatValue(_rowValues(5), _regressionResult.Fmt(7))
                         End If
                         ReportPrinter.Invoke(_rowValues(1), _zeroIndex, _rowValues(2), _zeroIndex, _rowValues(3), _zeroIndex, _rowValues(4), _zeroIndex, _rowValues(5), _zeroIndex, _rowValues(6), _zeroIndex, _header)
@@ -192,7 +192,7 @@ Partial Friend NotInheritable Class ReportBuilder11
                     ' And binds tighter than Or, so a row is listed when every row is requested,
                     ' or when its studentized residual exceeds 2 in magnitude and is not the
                     ' -1.7E+308 value.
-                    If _regressionResult.AllRows >= 1 Or Math.Abs(_currentRecord.Interval.StudentizedResidual) > 2.0 And _currentRecord.Interval.StudentizedResidual <> -1.7E+308 Then
+                    If _regressionResult.AllRows >= 1 Or Math.Abs(_currentRecord.Pred.StudentizedResidual) > 2.0 And _currentRecord.Pred.StudentizedResidual <> -1.7E+308 Then
                         cnobs = cnobs + 1
                         If cnobs > lnobs Then Exit For
                         If _lineCount = 0 Then
@@ -214,12 +214,12 @@ Partial Friend NotInheritable Class ReportBuilder11
                         End If
                         _lineCount = _lineCount + 1
                         _rowValues(1) = Math.Abs(_columnOffset)
-                        _rowValues(2) = ValueFormatter.FormatValue(_currentRecord.Interval.Fitted, _regressionResult.Fmt(14))
-                        _rowValues(3) = ValueFormatter.FormatValue(_currentRecord.Interval.StudentizedResidual, _regressionResult.Fmt(14))
-                        _rowValues(4) = ValueFormatter.FormatValue(_currentRecord.Interval.Diagnostic1, _regressionResult.Fmt(2))
-                        _rowValues(5) = ValueFormatter.FormatValue(_currentRecord.Interval.Diagnostic2, _regressionResult.Fmt(2))
-                        _rowValues(6) = ValueFormatter.FormatValue(_currentRecord.Interval.Diagnostic3, _regressionResult.Fmt(14))
-                        _rowValues(7) = ValueFormatter.FormatValue(_currentRecord.Interval.Diagnostic4, _regressionResult.Fmt(7))
+                        _rowValues(2) = ValueFormatter.FormatValue(_currentRecord.Pred.Fitted, _regressionResult.Fmt(14))
+                        _rowValues(3) = ValueFormatter.FormatValue(_currentRecord.Pred.StudentizedResidual, _regressionResult.Fmt(14))
+                        _rowValues(4) = ValueFormatter.FormatValue(_currentRecord.Pred.Diagnostic1, _regressionResult.Fmt(2))
+                        _rowValues(5) = ValueFormatter.FormatValue(_currentRecord.Pred.Diagnostic2, _regressionResult.Fmt(2))
+                        _rowValues(6) = ValueFormatter.FormatValue(_currentRecord.Pred.Diagnostic3, _regressionResult.Fmt(14))
+                        _rowValues(7) = ValueFormatter.FormatValue(_currentRecord.Pred.Diagnostic4, _regressionResult.Fmt(7))
                         ReportPrinter.WriteRow(_rowValues(1), _zeroIndex, _rowValues(2), _zeroIndex, _rowValues(3), _zeroIndex, _rowValues(4), _zeroIndex, _rowValues(5), _zeroIndex, _rowValues(6), _zeroIndex, _rowValues(7), _zeroIndex, _header)
 
                     End If

@@ -102,7 +102,7 @@ Namespace Reporting
                     _rowIndex -= 1
                 End While
 
-                _valueSeries(0) = _currentRecord.Interval.Resid
+                _valueSeries(0) = _currentRecord.Pred.Resid
 
                 If _currentRecord.ActualY <> -1.7E+308 Then
                     ' If DF Betas are needed and there are filters....
@@ -110,27 +110,27 @@ Namespace Reporting
                         For _rowIndex2 = 0 To _regressionResult.NAX
                             _rowIndex = _regressionResult.i(_rowIndex2)
                             If _rowIndex <> 0 Then
-                                _dataMatrix(_columnIndex2, _rowIndex) = _currentRecord.Interval.DfBetas(_rowIndex)
+                                _dataMatrix(_columnIndex2, _rowIndex) = _currentRecord.Pred.DfBetas(_rowIndex)
                             Else
                                 ' Coefficient index 0 has no column of its own, so its DFBETA is
                                 ' stored in column NAX1.
-                                _dataMatrix(_columnIndex2, _regressionResult.NAX1) = _currentRecord.Interval.DfBetas(_rowIndex)
+                                _dataMatrix(_columnIndex2, _regressionResult.NAX1) = _currentRecord.Pred.DfBetas(_rowIndex)
                             End If
                         Next _rowIndex2
                     End If
 
-                    _regressionResult.SumAbsResid = _regressionResult.SumAbsResid + Abs(_currentRecord.Interval.Resid)
+                    _regressionResult.SumAbsResid = _regressionResult.SumAbsResid + Abs(_currentRecord.Pred.Resid)
                     ' When Y is near zero the ratio falls back to the predicted value, and then to
                     ' the bare residual. Every row with Y present is counted. For example, a
                     ' residual of 2 with Y=40 adds 0.05.
                     If Abs(_currentRecord.ActualY) > ReportSettings.Epsilon Then
-                        _regressionResult.AAPError = _regressionResult.AAPError + Abs(_currentRecord.Interval.Resid / _currentRecord.ActualY)
+                        _regressionResult.AAPError = _regressionResult.AAPError + Abs(_currentRecord.Pred.Resid / _currentRecord.ActualY)
                         _regressionResult.AAPErrorN = _regressionResult.AAPErrorN + 1
-                    ElseIf Abs(_currentRecord.Interval.Predicted) > ReportSettings.Epsilon Then
-                        _regressionResult.AAPError = _regressionResult.AAPError + Abs(_currentRecord.Interval.Resid / _currentRecord.Interval.Predicted)
+                    ElseIf Abs(_currentRecord.Pred.Predicted) > ReportSettings.Epsilon Then
+                        _regressionResult.AAPError = _regressionResult.AAPError + Abs(_currentRecord.Pred.Resid / _currentRecord.Pred.Predicted)
                         _regressionResult.AAPErrorN = _regressionResult.AAPErrorN + 1
                     Else
-                        _regressionResult.AAPError = _regressionResult.AAPError + Abs(_currentRecord.Interval.Resid)
+                        _regressionResult.AAPError = _regressionResult.AAPError + Abs(_currentRecord.Pred.Resid)
                         _regressionResult.AAPErrorN = _regressionResult.AAPErrorN + 1
                     End If
 
@@ -146,27 +146,27 @@ Namespace Reporting
 
                     ' Rows with leverage near zero or at or above 1 are left out of both PRESS and
                     ' the Durbin-Watson sums.
-                    If _currentRecord.Interval.Leverage > ReportSettings.Epsilon And _currentRecord.Interval.Leverage < 1 Then
-                        _scaleOffset = _currentRecord.Interval.PressResid
-                        _regressionResult.PressAbs = _regressionResult.PressAbs + Abs(_currentRecord.Interval.PressResid)
-                        _regressionResult.Press = _regressionResult.Press + Math.Pow(_currentRecord.Interval.PressResid, 2)
-                        _axisScale = _axisScale + Math.Pow(_currentRecord.Interval.Resid, 2)
+                    If _currentRecord.Pred.Leverage > ReportSettings.Epsilon And _currentRecord.Pred.Leverage < 1 Then
+                        _scaleOffset = _currentRecord.Pred.PressResid
+                        _regressionResult.PressAbs = _regressionResult.PressAbs + Abs(_currentRecord.Pred.PressResid)
+                        _regressionResult.Press = _regressionResult.Press + Math.Pow(_currentRecord.Pred.PressResid, 2)
+                        _axisScale = _axisScale + Math.Pow(_currentRecord.Pred.Resid, 2)
 
                         If _lowerLimit <> -1.7E+308 Then
                             ' The residuals 1, -1, 2 give a numerator of 4+9=13 and a denominator
                             ' of 1+1+4=6, so DW is about 2.17.
-                            _gapWidth = _gapWidth + Math.Pow(_currentRecord.Interval.Resid - _lowerLimit, 2)
+                            _gapWidth = _gapWidth + Math.Pow(_currentRecord.Pred.Resid - _lowerLimit, 2)
                         End If
 
-                        _lowerLimit = _currentRecord.Interval.Resid
+                        _lowerLimit = _currentRecord.Pred.Resid
 
                     End If
 
-                    If _currentRecord.Interval.Resid <> -1.7E+308 Then
+                    If _currentRecord.Pred.Resid <> -1.7E+308 Then
                         _regressionResult.NumNoMissResid = _regressionResult.NumNoMissResid + 1
                         ' Non-missing residuals are packed from index 1 so the normality tests see
                         ' a gap-free array.
-                        _regressionResult.A.Resid(_regressionResult.NumNoMissResid) = _currentRecord.Interval.Resid
+                        _regressionResult.A.Resid(_regressionResult.NumNoMissResid) = _currentRecord.Pred.Resid
                     End If
                 ElseIf _regressionResult.DfBetasFlag = 1 Then
                     ' if DF Betas are needed and there are filters but a missing value is encountered
@@ -186,33 +186,33 @@ Namespace Reporting
                         If _regressionResult.S.SV(_rowIndex).Active = 1 Then
                             Select Case _rowIndex
                                 Case 1
-                                    CellWriter.AddWeighted(_currentRecord.Interval.Predicted, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRecord.Pred.Predicted, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
                                 Case 2
-                                    CellWriter.AddWeighted(_currentRecord.Interval.Resid, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRecord.Pred.Resid, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
                                 Case 3
-                                    CellWriter.AddWeighted(_currentRecord.Interval.BaselineTerm.SE, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRecord.Pred.MeanLimits.SE, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
                                 Case 4
-                                    CellWriter.AddWeighted(_currentRecord.Interval.BaselineTerm.Lower, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRecord.Pred.MeanLimits.Lower, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
                                 Case 5
-                                    CellWriter.AddWeighted(_currentRecord.Interval.BaselineTerm.Upper, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRecord.Pred.MeanLimits.Upper, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
                                 Case 6
-                                    CellWriter.AddWeighted(_currentRecord.Interval.AlternateBounds.SE, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRecord.Pred.PredLimits.SE, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
                                 Case 7
-                                    CellWriter.AddWeighted(_currentRecord.Interval.AlternateBounds.Lower, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRecord.Pred.PredLimits.Lower, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
                                 Case 8
-                                    CellWriter.AddWeighted(_currentRecord.Interval.AlternateBounds.Upper, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRecord.Pred.PredLimits.Upper, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
                                 Case 9
-                                    CellWriter.AddWeighted(_currentRecord.Interval.RStudent, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRecord.Pred.RStudent, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
                                 Case 10
-                                    CellWriter.AddWeighted(_currentRecord.Interval.Leverage, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRecord.Pred.Leverage, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
                                 Case 11
-                                    CellWriter.AddWeighted(_currentRecord.Interval.CooksD, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRecord.Pred.CooksD, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
                                 Case 12
-                                    CellWriter.AddWeighted(_currentRecord.Interval.Dffits, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRecord.Pred.Dffits, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
                                 Case 13
-                                    CellWriter.AddWeighted(_currentRecord.Interval.CovRatio, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRecord.Pred.CovRatio, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
                                 Case 14
-                                    CellWriter.AddWeighted(_currentRecord.Interval.TolXi, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRecord.Pred.TolXi, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
                                 Case 15
                                     If _regressionResult.Rob.Active <> 0 Then CellWriter.AddWeighted(_currentRecord.RobustWeight, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
                                 Case 16
@@ -221,7 +221,7 @@ Namespace Reporting
                                     ' keeps the first value at FCol.
                                     For _columnIndex = _regressionResult.Mdl.NoInt To _regressionResult.NAX
                                         _colorIndex = _regressionResult.i(_columnIndex)
-                                        CellWriter.AddWeighted(_currentRecord.Interval.DfBetas(_colorIndex), _columnOffset, _regressionResult.S.SV(_rowIndex).FCol + _columnIndex - _regressionResult.Mdl.NoInt)
+                                        CellWriter.AddWeighted(_currentRecord.Pred.DfBetas(_colorIndex), _columnOffset, _regressionResult.S.SV(_rowIndex).FCol + _columnIndex - _regressionResult.Mdl.NoInt)
                                     Next _columnIndex
                                 Case 19
                                     For _columnIndex = 1 To _regressionResult.NAX

@@ -169,10 +169,10 @@ Partial Friend NotInheritable Class ReportBuilder14
 					Case 1
 						' The lag plot pairs each actual value with the previous used row's actual
 						' value. For actuals 5, 7, 9 the points are (5,7) and (7,9).
-						If Not (_previousX = -1.7E+308) And Not (_currentRow.Interval.Actual = -1.7E+308) Then
+						If Not (_previousX = -1.7E+308) And Not (_currentRow.Pred.Actual = -1.7E+308) Then
 							count = count + 1
 							With points(count)
-								.Y = _currentRow.Interval.Actual
+								.Y = _currentRow.Pred.Actual
 								.X = _previousX
 								.Group = 1
 								.W = 1
@@ -182,11 +182,11 @@ Partial Friend NotInheritable Class ReportBuilder14
 						End If
 						' This is updated even when the current actual is the marker. A missing
 						' value therefore also suppresses the pair for the next row.
-						_previousX = _currentRow.Interval.Actual
+						_previousX = _currentRow.Pred.Actual
 					Case 2
 						count = count + 1
 						With points(count)
-							.Y = _currentRow.Interval.Actual
+							.Y = _currentRow.Pred.Actual
 							.X = row
 							.Group = 1
 							.W = 1
@@ -195,11 +195,11 @@ Partial Friend NotInheritable Class ReportBuilder14
 						End With
 					Case 3
 						' Only rows whose residual exceeds _baseline are plotted.
-						If _currentRow.Interval.Residual > _baseline Then
+						If _currentRow.Pred.Residual > _baseline Then
 							count = count + 1
 							With points(count)
-								.Y = _currentRow.Interval.StudentResid
-								.X = _currentRow.Interval.Residual
+								.Y = _currentRow.Pred.StudentResid
+								.X = _currentRow.Pred.Residual
 								.Group = 1
 								.W = 1
 								.F = 1
@@ -209,8 +209,8 @@ Partial Friend NotInheritable Class ReportBuilder14
 					Case 4
 						count = count + 1
 						With points(count)
-							.Y = _currentRow.Interval.Actual
-							.X = _currentRow.Interval.WeightedResid
+							.Y = _currentRow.Pred.Actual
+							.X = _currentRow.Pred.WeightedResid
 							.Group = 1
 							.W = 1
 							.F = 1
@@ -219,7 +219,7 @@ Partial Friend NotInheritable Class ReportBuilder14
 					Case 5
 						count = count + 1
 						With points(count)
-							.Y = _currentRow.Interval.Actual
+							.Y = _currentRow.Pred.Actual
 							.X = _currentRow.Obs.Xd(xTerm)
 							.Group = 1
 							.W = 1
@@ -227,10 +227,10 @@ Partial Friend NotInheritable Class ReportBuilder14
 							.Text = row.ToString
 						End With
 					Case 6
-						If _currentRow.Interval.Residual > _baseline Then
+						If _currentRow.Pred.Residual > _baseline Then
 							count = count + 1
 							With points(count)
-								.Y = _currentRow.Interval.StudentResid
+								.Y = _currentRow.Pred.StudentResid
 								.X = _currentRow.Obs.Xd(xTerm)
 								.Group = 1
 								.W = 1
@@ -244,7 +244,7 @@ Partial Friend NotInheritable Class ReportBuilder14
 							' X must be set before Y, because Y reads .X. For residual 3, Beta 0.5
 							' and X 4, the point is (4, 5).
 							.X = _currentRow.Obs.Xd(xTerm)
-							.Y = _currentRow.Interval.Residual + _model.Mat.Beta(xTerm) * .X
+							.Y = _currentRow.Pred.Residual + _model.Mat.Beta(xTerm) * .X
 							.Group = 1
 							.W = 1
 							.F = 1

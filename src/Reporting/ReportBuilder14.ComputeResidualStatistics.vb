@@ -84,32 +84,32 @@ Namespace Reporting
                     _sampleValues(_rowIndex) = _sampleValues(_rowIndex - 1)
                 Next
 
-                _sampleValues(0) = _currentRow.Interval.Residual
+                _sampleValues(0) = _currentRow.Pred.Residual
 
                 If _currentRow.Y <> -1.7E+308 Then
                     If _model.DfBetasFlag = 1 Then
                         For _rowIndex2 = 0 To _model.Nax
                             _rowIndex = _model.i(_rowIndex2)
                             If _rowIndex <> 0 Then
-                                _matrixValues(CurrentAlpha, _rowIndex) = _currentRow.Interval.DfBetas(_rowIndex)
+                                _matrixValues(CurrentAlpha, _rowIndex) = _currentRow.Pred.DfBetas(_rowIndex)
                             Else
-                                _matrixValues(CurrentAlpha, _model.NaxPlusOne) = _currentRow.Interval.DfBetas(_rowIndex)
+                                _matrixValues(CurrentAlpha, _model.NaxPlusOne) = _currentRow.Pred.DfBetas(_rowIndex)
                             End If
                         Next
                     End If
-                    _model.SumAbsResid = _model.SumAbsResid + Math.Abs(_currentRow.Interval.Residual)
+                    _model.SumAbsResid = _model.SumAbsResid + Math.Abs(_currentRow.Pred.Residual)
 
                     ' When Y is near zero, the percent error divides by the prediction instead.
                     ' When both are zero, the bare absolute residual is added. Example: residual 2
                     ' and Y 10 add 0.2.
                     If Math.Abs(_currentRow.Y) > ReportSettings.Epsilon Then
-                        _model.AAPError = _model.AAPError + Math.Abs(_currentRow.Interval.Residual / _currentRow.Y)
+                        _model.AAPError = _model.AAPError + Math.Abs(_currentRow.Pred.Residual / _currentRow.Y)
                         _model.AAPErrorN = _model.AAPErrorN + 1
-                    ElseIf Math.Abs(_currentRow.Interval.Predicted) > ReportSettings.Epsilon Then 'if the denominator in APE formula is zero..but not the estimate itself
-                        _model.AAPError = _model.AAPError + Math.Abs(_currentRow.Interval.Residual / _currentRow.Interval.Predicted)
+                    ElseIf Math.Abs(_currentRow.Pred.Predicted) > ReportSettings.Epsilon Then 'if the denominator in APE formula is zero..but not the estimate itself
+                        _model.AAPError = _model.AAPError + Math.Abs(_currentRow.Pred.Residual / _currentRow.Pred.Predicted)
                         _model.AAPErrorN = _model.AAPErrorN + 1
                     Else
-                        _model.AAPError = _model.AAPError + Math.Abs(_currentRow.Interval.Residual)
+                        _model.AAPError = _model.AAPError + Math.Abs(_currentRow.Pred.Residual)
                         _model.AAPErrorN = _model.AAPErrorN + 1
                     End If
 
@@ -124,24 +124,24 @@ Namespace Reporting
 
                     ' Only rows with a hat value above Epsilon and below 1 enter PRESS and both
                     ' Durbin-Watson sums.
-                    If _currentRow.Interval.HatDiag > ReportSettings.Epsilon And _currentRow.Interval.HatDiag < 1 Then
-                        _pValue = _currentRow.Interval.PressResid
+                    If _currentRow.Pred.HatDiag > ReportSettings.Epsilon And _currentRow.Pred.HatDiag < 1 Then
+                        _pValue = _currentRow.Pred.PressResid
 
-                        _model.PressAbs = _model.PressAbs + Math.Abs(_currentRow.Interval.PressResid)
-                        _model.Press = _model.Press + _currentRow.Interval.PressResid ^ 2
-                        _densityFactor = _densityFactor + (_currentRow.Interval.Residual ^ 2)
+                        _model.PressAbs = _model.PressAbs + Math.Abs(_currentRow.Pred.PressResid)
+                        _model.Press = _model.Press + _currentRow.Pred.PressResid ^ 2
+                        _densityFactor = _densityFactor + (_currentRow.Pred.Residual ^ 2)
                         ' The first qualifying residual adds only to the denominator; differences
                         ' start with the second one.
                         If _adjustedRSquared <> -1.7E+308 Then
-                            _markerRadius = _markerRadius + (_currentRow.Interval.Residual - _adjustedRSquared) ^ 2
+                            _markerRadius = _markerRadius + (_currentRow.Pred.Residual - _adjustedRSquared) ^ 2
                         End If
-                        _adjustedRSquared = _currentRow.Interval.Residual
+                        _adjustedRSquared = _currentRow.Pred.Residual
                     End If
 
-                    If _currentRow.Interval.Residual <> -1.7E+308 Then
+                    If _currentRow.Pred.Residual <> -1.7E+308 Then
                         _model.NumNoMissResid = _model.NumNoMissResid + 1
                         ' Resid is 1-based and holds only non-missing residuals, packed together.
-                        _model.A.Resid(_model.NumNoMissResid) = _currentRow.Interval.Residual
+                        _model.A.Resid(_model.NumNoMissResid) = _currentRow.Pred.Residual
                     End If
                 ElseIf _model.DfBetasFlag = 1 Then
                     For _rowIndex2 = 0 To _model.Nax
@@ -155,33 +155,33 @@ Namespace Reporting
                         If _model.S.SV(_rowIndex).Active = 1 Then
                             Select Case _rowIndex
                                 Case 1
-                                    CellWriter.AddWeighted(_currentRow.Interval.Predicted, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRow.Pred.Predicted, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 2
-                                    CellWriter.AddWeighted(_currentRow.Interval.Residual, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRow.Pred.Residual, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 3
-                                    CellWriter.AddWeighted(_currentRow.Interval.BaselineTerm.SE, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRow.Pred.MeanLimits.SE, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 4
-                                    CellWriter.AddWeighted(_currentRow.Interval.BaselineTerm.Lower, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRow.Pred.MeanLimits.Lower, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 5
-                                    CellWriter.AddWeighted(_currentRow.Interval.BaselineTerm.Upper, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRow.Pred.MeanLimits.Upper, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 6
-                                    CellWriter.AddWeighted(_currentRow.Interval.AlternateBounds.SE, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRow.Pred.PredLimits.SE, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 7
-                                    CellWriter.AddWeighted(_currentRow.Interval.AlternateBounds.Lower, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRow.Pred.PredLimits.Lower, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 8
-                                    CellWriter.AddWeighted(_currentRow.Interval.AlternateBounds.Upper, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRow.Pred.PredLimits.Upper, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 9
-                                    CellWriter.AddWeighted(_currentRow.Interval.StudentizedResid, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRow.Pred.StudentizedResid, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 10
-                                    CellWriter.AddWeighted(_currentRow.Interval.HatDiag, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRow.Pred.HatDiag, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 11
-                                    CellWriter.AddWeighted(_currentRow.Interval.CookD, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRow.Pred.CookD, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 12
-                                    CellWriter.AddWeighted(_currentRow.Interval.DfFits, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRow.Pred.DfFits, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 13
-                                    CellWriter.AddWeighted(_currentRow.Interval.RStudent, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRow.Pred.RStudent, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 14
-                                    CellWriter.AddWeighted(_currentRow.Interval.CovRatio, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.AddWeighted(_currentRow.Pred.CovRatio, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 15
                                     If _model.Rob.Active = 0 Then Exit Select
                                     CellWriter.AddWeighted(_currentRow.RobustWeight, _precision, _model.S.SV(_rowIndex).FCol)
@@ -190,7 +190,7 @@ Namespace Reporting
                                     ' in FCol.
                                     For _startIndex = _model.Mdl.NoInt To _model.Nax
                                         _labelCount = _model.i(_startIndex)
-                                        CellWriter.AddWeighted(_currentRow.Interval.DfBetas(_labelCount), _precision, _model.S.SV(_rowIndex).FCol + _startIndex - _model.Mdl.NoInt)
+                                        CellWriter.AddWeighted(_currentRow.Pred.DfBetas(_labelCount), _precision, _model.S.SV(_rowIndex).FCol + _startIndex - _model.Mdl.NoInt)
                                     Next
                                 Case 19 'x matrix
                                     For _startIndex = 1 To _model.Nax

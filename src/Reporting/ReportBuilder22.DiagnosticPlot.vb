@@ -192,20 +192,20 @@ Partial Friend NotInheritable Class ReportBuilder22
                         ' first usable row gives no point. _previousX is updated even when the
                         ' residual is missing, so a missing residual also drops the point for the
                         ' row after it.
-                        If Not (_previousX = -1.7E+308) And Not (_currentObservation.Interval.Residual = -1.7E+308) Then
+                        If Not (_previousX = -1.7E+308) And Not (_currentObservation.Pred.Residual = -1.7E+308) Then
                             n = n + 1
-                            o(n).Y = _currentObservation.Interval.Residual
+                            o(n).Y = _currentObservation.Pred.Residual
                             o(n).X = _previousX
                             o(n).Group = 1
                             o(n).W = 1
                             o(n).F = 1
                             o(n).Text = CStr(m)
                         End If
-                        _previousX = _currentObservation.Interval.Residual
+                        _previousX = _currentObservation.Pred.Residual
 
                     Case 2              ' studentized residuals plot
                         n = n + 1
-                        o(n).Y = _currentObservation.Interval.Residual
+                        o(n).Y = _currentObservation.Pred.Residual
                         o(n).X = m
                         o(n).Group = 1
                         o(n).W = 1
@@ -214,10 +214,10 @@ Partial Friend NotInheritable Class ReportBuilder22
 
                     Case 3              ' studentized residuals plot v yhat
                         ' Only rows whose predicted value is above _scaleFactor are plotted.
-                        If _currentObservation.Interval.Predicted > _scaleFactor Then
+                        If _currentObservation.Pred.Predicted > _scaleFactor Then
                             n = n + 1
-                            o(n).Y = _currentObservation.Interval.StudentResidual
-                            o(n).X = _currentObservation.Interval.Predicted
+                            o(n).Y = _currentObservation.Pred.StudentResidual
+                            o(n).X = _currentObservation.Pred.Predicted
                             o(n).Group = 1
                             o(n).W = 1
                             o(n).F = 1
@@ -225,15 +225,15 @@ Partial Friend NotInheritable Class ReportBuilder22
                         End If
                     Case 4              ' hat y() plot y() vs hat()
                         n = n + 1
-                        o(n).Y = _currentObservation.Interval.Residual
-                        o(n).X = _currentObservation.Interval.HatDiagonal
+                        o(n).Y = _currentObservation.Pred.Residual
+                        o(n).X = _currentObservation.Pred.HatDiagonal
                         o(n).Group = 1
                         o(n).W = 1
                         o(n).F = 1
                         o(n).Text = CStr(m)
                     Case 5
                         n = n + 1
-                        o(n).Y = _currentObservation.Interval.Residual
+                        o(n).Y = _currentObservation.Pred.Residual
                         o(n).X = _currentObservation.MLObs.Xd(d)
                         o(n).Group = 1
                         o(n).W = 1
@@ -242,9 +242,9 @@ Partial Friend NotInheritable Class ReportBuilder22
 
                     Case 6
                         'studentized residuals v x
-                        If _currentObservation.Interval.Predicted > _scaleFactor Then
+                        If _currentObservation.Pred.Predicted > _scaleFactor Then
                             n = n + 1
-                            o(n).Y = _currentObservation.Interval.StudentResidual
+                            o(n).Y = _currentObservation.Pred.StudentResidual
                             o(n).X = _currentObservation.MLObs.Xd(d)
                             o(n).Group = 1
                             o(n).W = 1
@@ -258,7 +258,7 @@ Partial Friend NotInheritable Class ReportBuilder22
                         ' Partial residual: the residual plus this term's fitted contribution. For
                         ' example, a residual of 0.5, Beta(d) of 2 and x of 3 gives Y = 6.5. X
                         ' must be set before this line.
-                        o(n).Y = _currentObservation.Interval.Residual + Results.Mat.Beta(d) * o(n).X
+                        o(n).Y = _currentObservation.Pred.Residual + Results.Mat.Beta(d) * o(n).X
                         o(n).Group = 1
                         o(n).W = 1
                         o(n).F = 1

@@ -117,10 +117,10 @@ Partial Friend NotInheritable Class ReportBuilder22
                         _rowValues(1) = Math.Abs(_displayMode)
 
                         _rowValues(2) = ValueFormatter.FormatValue(_currentObservation.Estimate, Results.Fmt(14))
-                        _rowValues(3) = ValueFormatter.FormatValue(_currentObservation.Interval.Coefficient, Results.Fmt(14))
-                        _rowValues(4) = ValueFormatter.FormatValue(_currentObservation.Interval.BaselineTerm.SE, Results.Fmt(11))
-                        _rowValues(5) = ValueFormatter.FormatValue(_currentObservation.Interval.BaselineTerm.Lower, Results.Fmt(14))
-                        _rowValues(6) = ValueFormatter.FormatValue(_currentObservation.Interval.BaselineTerm.Upper, Results.Fmt(14))
+                        _rowValues(3) = ValueFormatter.FormatValue(_currentObservation.Pred.Coefficient, Results.Fmt(14))
+                        _rowValues(4) = ValueFormatter.FormatValue(_currentObservation.Pred.MeanLimits.SE, Results.Fmt(11))
+                        _rowValues(5) = ValueFormatter.FormatValue(_currentObservation.Pred.MeanLimits.Lower, Results.Fmt(14))
+                        _rowValues(6) = ValueFormatter.FormatValue(_currentObservation.Pred.MeanLimits.Upper, Results.Fmt(14))
 
                         Call ReportPrinter.Invoke(_rowValues(1), BlankSpan, _rowValues(2), BlankSpan, _rowValues(3), BlankSpan, _rowValues(4), BlankSpan, _rowValues(5), BlankSpan, _rowValues(6), BlankSpan, _document)
 
@@ -150,12 +150,12 @@ Partial Friend NotInheritable Class ReportBuilder22
                         _rowValues(1) = Math.Abs(_displayMode)
 
                         _rowValues(2) = ValueFormatter.FormatValue(_currentObservation.Estimate, Results.Fmt(14))
-                        _rowValues(3) = ValueFormatter.FormatValue(_currentObservation.Interval.Coefficient, Results.Fmt(14))
+                        _rowValues(3) = ValueFormatter.FormatValue(_currentObservation.Pred.Coefficient, Results.Fmt(14))
                         ' This layout matches layout 1 except that the error and limits come from
-                        ' AlternateBounds instead of BaselineTerm.
-                        _rowValues(4) = ValueFormatter.FormatValue(_currentObservation.Interval.AlternateBounds.SE, Results.Fmt(11))
-                        _rowValues(5) = ValueFormatter.FormatValue(_currentObservation.Interval.AlternateBounds.Lower, Results.Fmt(14))
-                        _rowValues(6) = ValueFormatter.FormatValue(_currentObservation.Interval.AlternateBounds.Upper, Results.Fmt(14))
+                        ' PredLimits instead of MeanLimits.
+                        _rowValues(4) = ValueFormatter.FormatValue(_currentObservation.Pred.PredLimits.SE, Results.Fmt(11))
+                        _rowValues(5) = ValueFormatter.FormatValue(_currentObservation.Pred.PredLimits.Lower, Results.Fmt(14))
+                        _rowValues(6) = ValueFormatter.FormatValue(_currentObservation.Pred.PredLimits.Upper, Results.Fmt(14))
 
                         Call ReportPrinter.Invoke(_rowValues(1), BlankSpan, _rowValues(2), BlankSpan, _rowValues(3), BlankSpan, _rowValues(4), BlankSpan, _rowValues(5), BlankSpan, _rowValues(6), BlankSpan, _document)
                     End If
@@ -184,20 +184,20 @@ Partial Friend NotInheritable Class ReportBuilder22
                         _rowValues(1) = Math.Abs(_displayMode)
 
                         _rowValues(2) = ValueFormatter.FormatValue(_currentObservation.Estimate, Results.Fmt(14))
-                        _rowValues(3) = ValueFormatter.FormatValue(_currentObservation.Interval.Coefficient, Results.Fmt(14))
-                        _rowValues(4) = ValueFormatter.FormatValue(_currentObservation.Interval.Change, Results.Fmt(14))
+                        _rowValues(3) = ValueFormatter.FormatValue(_currentObservation.Pred.Coefficient, Results.Fmt(14))
+                        _rowValues(4) = ValueFormatter.FormatValue(_currentObservation.Pred.Change, Results.Fmt(14))
                         ' The standard deviation column is filled only for a non-negative
                         ' variance; otherwise it stays blank.
-                        If _currentObservation.Interval.Variance >= 0 Then
-                            _rowValues(6) = ValueFormatter.FormatValue(Math.Sqrt(Math.Abs(_currentObservation.Interval.Variance)), Results.Fmt(6))
+                        If _currentObservation.Pred.Variance >= 0 Then
+                            _rowValues(6) = ValueFormatter.FormatValue(Math.Sqrt(Math.Abs(_currentObservation.Pred.Variance)), Results.Fmt(6))
                         End If
                         ' The percentage is |Change / Estimate| * 100. For example, Change 0.5 and
                         ' Estimate -2 give 25. It is skipped when Estimate is within Epsilon of
                         ' zero or either value is -1.7E+308, which leaves the column blank.
-                        If Math.Abs(_currentObservation.Estimate) > ReportSettings.Epsilon And Not _currentObservation.Estimate = -1.7E+308 And Not _currentObservation.Interval.Change = -1.7E+308 Then
+                        If Math.Abs(_currentObservation.Estimate) > ReportSettings.Epsilon And Not _currentObservation.Estimate = -1.7E+308 And Not _currentObservation.Pred.Change = -1.7E+308 Then
                             ' _rowValues(5) first holds the number and is then overwritten with
                             ' its formatted text.
-                            _rowValues(5) = Math.Abs(_currentObservation.Interval.Change / _currentObservation.Estimate) * 100
+                            _rowValues(5) = Math.Abs(_currentObservation.Pred.Change / _currentObservation.Estimate) * 100
                             _rowValues(5) = ValueFormatter.FormatValue(_rowValues(5), Results.Fmt(7))
 
                         End If
@@ -208,7 +208,7 @@ Partial Friend NotInheritable Class ReportBuilder22
                 Case 4
                     ' And binds before Or, so the -1.7E+308 check applies only to the
                     ' |TestStatistic| > 2 test. When AllRows is 1 or more, every row prints.
-                    If Results.AllRows >= 1 Or Math.Abs(_currentObservation.Interval.TestStatistic) > 2 And Not _currentObservation.Interval.TestStatistic = -1.7E+308 Then
+                    If Results.AllRows >= 1 Or Math.Abs(_currentObservation.Pred.TestStatistic) > 2 And Not _currentObservation.Pred.TestStatistic = -1.7E+308 Then
                         count = count + 1
                         If count > maxRows Then Exit For
                         If LinesOnPage = 0 Then
@@ -230,12 +230,12 @@ Partial Friend NotInheritable Class ReportBuilder22
                         LinesOnPage = LinesOnPage + 1
                         _rowValues(1) = Math.Abs(_displayMode)
 
-                        _rowValues(2) = ValueFormatter.FormatValue(_currentObservation.Interval.ObservedValue, Results.Fmt(14))
-                        _rowValues(3) = ValueFormatter.FormatValue(_currentObservation.Interval.TestStatistic, Results.Fmt(14))
-                        _rowValues(4) = ValueFormatter.FormatValue(_currentObservation.Interval.Measure1, Results.Fmt(2))
-                        _rowValues(5) = ValueFormatter.FormatValue(_currentObservation.Interval.Measure2, Results.Fmt(2))
-                        _rowValues(6) = ValueFormatter.FormatValue(_currentObservation.Interval.Measure3, Results.Fmt(14))
-                        _rowValues(7) = ValueFormatter.FormatValue(_currentObservation.Interval.Measure4, Results.Fmt(7))
+                        _rowValues(2) = ValueFormatter.FormatValue(_currentObservation.Pred.ObservedValue, Results.Fmt(14))
+                        _rowValues(3) = ValueFormatter.FormatValue(_currentObservation.Pred.TestStatistic, Results.Fmt(14))
+                        _rowValues(4) = ValueFormatter.FormatValue(_currentObservation.Pred.Measure1, Results.Fmt(2))
+                        _rowValues(5) = ValueFormatter.FormatValue(_currentObservation.Pred.Measure2, Results.Fmt(2))
+                        _rowValues(6) = ValueFormatter.FormatValue(_currentObservation.Pred.Measure3, Results.Fmt(14))
+                        _rowValues(7) = ValueFormatter.FormatValue(_currentObservation.Pred.Measure4, Results.Fmt(7))
 
                         Call ReportPrinter.WriteRow(_rowValues(1), BlankSpan, _rowValues(2), BlankSpan, _rowValues(3), BlankSpan, _rowValues(4), BlankSpan, _rowValues(5), BlankSpan, _rowValues(6), BlankSpan, _rowValues(7), BlankSpan, _document)
                     End If
@@ -264,14 +264,14 @@ Partial Friend NotInheritable Class ReportBuilder22
                         _rowValues(1) = Math.Abs(_displayMode)
 
                         _rowValues(2) = ValueFormatter.FormatValue(_currentObservation.Estimate, Results.Fmt(14))
-                        _rowValues(3) = ValueFormatter.FormatValue(_currentObservation.Interval.Coefficient, Results.Fmt(14))
-                        _rowValues(4) = ValueFormatter.FormatValue(_currentObservation.Interval.Change, Results.Fmt(14))
+                        _rowValues(3) = ValueFormatter.FormatValue(_currentObservation.Pred.Coefficient, Results.Fmt(14))
+                        _rowValues(4) = ValueFormatter.FormatValue(_currentObservation.Pred.Change, Results.Fmt(14))
 
                         _rowValues(6) = ValueFormatter.FormatValue(_currentObservation.Distance, Results.Fmt(8))
                         ' This is the same percentage rule as in layout 3, for example 25 for
                         ' Change 0.5 and Estimate -2.
-                        If Math.Abs(_currentObservation.Estimate) > ReportSettings.Epsilon And Not _currentObservation.Estimate = -1.7E+308 And Not _currentObservation.Interval.Change = -1.7E+308 Then
-                            _rowValues(5) = Math.Abs(_currentObservation.Interval.Change / _currentObservation.Estimate) * 100
+                        If Math.Abs(_currentObservation.Estimate) > ReportSettings.Epsilon And Not _currentObservation.Estimate = -1.7E+308 And Not _currentObservation.Pred.Change = -1.7E+308 Then
+                            _rowValues(5) = Math.Abs(_currentObservation.Pred.Change / _currentObservation.Estimate) * 100
                             _rowValues(5) = ValueFormatter.FormatValue(_rowValues(5), Results.Fmt(7))
                         End If
                         Call ReportPrinter.Invoke(_rowValues(1), BlankSpan, _rowValues(2), BlankSpan, _rowValues(3), BlankSpan, _rowValues(4), BlankSpan, _rowValues(5), BlankSpan, _rowValues(6), BlankSpan, _document)

@@ -190,10 +190,10 @@ Partial Friend NotInheritable Class ReportBuilder24
                Case 1
                   ' Pairs each YHat with the one before it. YHats 2.0, 3.5, 4.1 give points (2.0,
                   ' 3.5) and (3.5, 4.1).
-                  If _alphaLevel <> -1.7E+308 And _currentObs.Interval.YHat <> -1.7E+308 Then
+                  If _alphaLevel <> -1.7E+308 And _currentObs.Pred.YHat <> -1.7E+308 Then
                      JSave += 1
                      With PlotArr(JSave)
-                        .Y = _currentObs.Interval.YHat
+                        .Y = _currentObs.Pred.YHat
                         .X = _alphaLevel
                         .Group = 1
                         .W = 1
@@ -203,11 +203,11 @@ Partial Friend NotInheritable Class ReportBuilder24
                   End If
                   ' Updated even when no point was added, so a row whose YHat is the marker also
                   ' suppresses the next row's point.
-                  _alphaLevel = _currentObs.Interval.YHat
+                  _alphaLevel = _currentObs.Pred.YHat
                Case 2
                   JSave += 1
                   With PlotArr(JSave)
-                     .Y = _currentObs.Interval.YHat
+                     .Y = _currentObs.Pred.YHat
                      .X = K
                      .Group = 1
                      .W = 1
@@ -217,11 +217,11 @@ Partial Friend NotInheritable Class ReportBuilder24
                Case 3
                   ' Only rows whose VarStab is strictly above _slope are plotted, so NumRows may
                   ' end up larger than the point count.
-                  If _currentObs.Interval.VarStab > _slope Then
+                  If _currentObs.Pred.VarStab > _slope Then
                      JSave += 1
                      With PlotArr(JSave)
-                        .Y = _currentObs.Interval.Res
-                        .X = _currentObs.Interval.VarStab
+                        .Y = _currentObs.Pred.Res
+                        .X = _currentObs.Pred.VarStab
                         .Group = 1
                         .W = 1
                         .F = 1
@@ -231,8 +231,8 @@ Partial Friend NotInheritable Class ReportBuilder24
                Case 4
                   JSave += 1
                   With PlotArr(JSave)
-                     .Y = _currentObs.Interval.YHat
-                     .X = _currentObs.Interval.ActualMinusR
+                     .Y = _currentObs.Pred.YHat
+                     .X = _currentObs.Pred.ActualMinusR
                      .Group = 1
                      .W = 1
                      .F = 1
@@ -241,7 +241,7 @@ Partial Friend NotInheritable Class ReportBuilder24
                Case 5
                   JSave += 1
                   With PlotArr(JSave)
-                     .Y = _currentObs.Interval.YHat
+                     .Y = _currentObs.Pred.YHat
                      .X = _currentObs.Observation.Xd(AxVar)
                      .Group = 1
                      .W = 1
@@ -249,10 +249,10 @@ Partial Friend NotInheritable Class ReportBuilder24
                      .Text = K.ToString
                   End With
                Case 6
-                  If _currentObs.Interval.VarStab > _slope Then
+                  If _currentObs.Pred.VarStab > _slope Then
                      JSave += 1
                      With PlotArr(JSave)
-                        .Y = _currentObs.Interval.Res
+                        .Y = _currentObs.Pred.Res
                         .X = _currentObs.Observation.Xd(AxVar)
                         .Group = 1
                         .W = 1
@@ -267,7 +267,7 @@ Partial Friend NotInheritable Class ReportBuilder24
                      ' X is set before Y because Y reads .X. With YHat 1.2, Beta 0.5 and X 4, Y is
                      ' 3.2.
                      .X = _currentObs.Observation.Xd(AxVar)
-                     .Y = _currentObs.Interval.YHat + _modelResults.Mat.Beta(AxVar) * .X
+                     .Y = _currentObs.Pred.YHat + _modelResults.Mat.Beta(AxVar) * .X
                      .Group = 1
                      .W = 1
                      .F = 1

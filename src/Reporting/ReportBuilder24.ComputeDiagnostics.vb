@@ -82,7 +82,7 @@ Partial Friend NotInheritable Class ReportBuilder24
             For _rowIndex = _columnWidth To 1 Step -1
                 _residuals(_rowIndex) = _residuals(_rowIndex - 1)
             Next _rowIndex
-            _residuals(0) = _currentObs.Interval.Resid
+            _residuals(0) = _currentObs.Pred.Resid
             If _currentObs.YHat <> -1.7E+308 Then
                 If _modelResults.DfBetasFlag = 1 Then
                     For LoopIndex = 0 To _modelResults.Nax
@@ -90,24 +90,24 @@ Partial Friend NotInheritable Class ReportBuilder24
                         ' The intercept's DfBetas value is stored in the last column, NaxPlusOne,
                         ' and other terms in their own index column.
                         If _rowIndex = 0 Then  'intercept
-                            _coefficientMatrix(_alphaIndex, _modelResults.NaxPlusOne) = _currentObs.Interval.DfBetas(_rowIndex)
+                            _coefficientMatrix(_alphaIndex, _modelResults.NaxPlusOne) = _currentObs.Pred.DfBetas(_rowIndex)
                         Else
-                            _coefficientMatrix(_alphaIndex, _rowIndex) = _currentObs.Interval.DfBetas(_rowIndex)
+                            _coefficientMatrix(_alphaIndex, _rowIndex) = _currentObs.Pred.DfBetas(_rowIndex)
                         End If
                     Next LoopIndex
                 End If
-                _modelResults.SumAbsResid += Math.Abs(_currentObs.Interval.Resid)
+                _modelResults.SumAbsResid += Math.Abs(_currentObs.Pred.Resid)
                 ' Absolute percent error divides by the prediction, or by Y when the prediction is
                 ' near zero. When both are zero it uses the raw residual. Every predicted row is
                 ' counted.
                 If Math.Abs(_currentObs.YHat) > ReportSettings.Epsilon Then
-                    _modelResults.AAPError += Math.Abs(_currentObs.Interval.Resid / _currentObs.YHat)
+                    _modelResults.AAPError += Math.Abs(_currentObs.Pred.Resid / _currentObs.YHat)
                     _modelResults.AAPErrorN += 1
-                ElseIf Math.Abs(_currentObs.Interval.Y) > 0 Then
-                    _modelResults.AAPError += Math.Abs(_currentObs.Interval.Resid / _currentObs.Interval.Y)
+                ElseIf Math.Abs(_currentObs.Pred.Y) > 0 Then
+                    _modelResults.AAPError += Math.Abs(_currentObs.Pred.Resid / _currentObs.Pred.Y)
                     _modelResults.AAPErrorN += 1
                 Else
-                    _modelResults.AAPError += Math.Abs(_currentObs.Interval.Resid)
+                    _modelResults.AAPError += Math.Abs(_currentObs.Pred.Resid)
                     _modelResults.AAPErrorN += 1
                 End If
                 For _rowIndex = 0 To _columnWidth
@@ -117,19 +117,19 @@ Partial Friend NotInheritable Class ReportBuilder24
                 Next _rowIndex
                 ' Rows whose hat value is at or below Epsilon, or at or above 1, are left out of
                 ' PRESS and out of both Durbin-Watson sums.
-                If _currentObs.Interval.Hat > ReportSettings.Epsilon And _currentObs.Interval.Hat < 1 Then
-                    _confidenceLevel = _currentObs.Interval.PressResid
-                    _modelResults.PressAbs += Math.Abs(_currentObs.Interval.PressResid)
-                    _modelResults.Press += _currentObs.Interval.PressResid ^ 2
-                    _sectionWidth += _currentObs.Interval.Resid ^ 2
-                    If _betaLevel <> -1.7E+308 Then _plotSpacing += (_currentObs.Interval.Resid - _betaLevel) ^ 2
-                    _betaLevel = _currentObs.Interval.Resid
+                If _currentObs.Pred.Hat > ReportSettings.Epsilon And _currentObs.Pred.Hat < 1 Then
+                    _confidenceLevel = _currentObs.Pred.PressResid
+                    _modelResults.PressAbs += Math.Abs(_currentObs.Pred.PressResid)
+                    _modelResults.Press += _currentObs.Pred.PressResid ^ 2
+                    _sectionWidth += _currentObs.Pred.Resid ^ 2
+                    If _betaLevel <> -1.7E+308 Then _plotSpacing += (_currentObs.Pred.Resid - _betaLevel) ^ 2
+                    _betaLevel = _currentObs.Pred.Resid
                 End If
-                If _currentObs.Interval.Resid <> -1.7E+308 Then
+                If _currentObs.Pred.Resid <> -1.7E+308 Then
                     _modelResults.NumNoMissResid = _modelResults.NumNoMissResid + 1
                     ' Resid is filled from index 1, with only non-missing residuals packed
                     ' together.
-                    _modelResults.A.Resid(_modelResults.NumNoMissResid) = _currentObs.Interval.Resid
+                    _modelResults.A.Resid(_modelResults.NumNoMissResid) = _currentObs.Pred.Resid
                 End If
             ElseIf _modelResults.DfBetasFlag = 1 Then
                 For LoopIndex = 0 To _modelResults.Nax
@@ -143,20 +143,20 @@ Partial Friend NotInheritable Class ReportBuilder24
                 For _rowIndex = 1 To _modelResults.S.NumSV
                     If _modelResults.S.SV(_rowIndex).Active = 1 Then
                         Select Case _rowIndex
-                            Case 1 : CellWriter.AddWeighted(_currentObs.Interval.Y, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
-                            Case 2 : CellWriter.AddWeighted(_currentObs.Interval.Resid, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
-                            Case 3 : CellWriter.AddWeighted(_currentObs.Interval.BaselineTerm.SE, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
-                            Case 4 : CellWriter.AddWeighted(_currentObs.Interval.BaselineTerm.Lower, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
-                            Case 5 : CellWriter.AddWeighted(_currentObs.Interval.BaselineTerm.Upper, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
-                            Case 6 : CellWriter.AddWeighted(_currentObs.Interval.AlternateBounds.SE, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
-                            Case 7 : CellWriter.AddWeighted(_currentObs.Interval.AlternateBounds.Lower, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
-                            Case 8 : CellWriter.AddWeighted(_currentObs.Interval.AlternateBounds.Upper, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
-                            Case 9 : CellWriter.AddWeighted(_currentObs.Interval.DiffP, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
-                            Case 10 : CellWriter.AddWeighted(_currentObs.Interval.Hat, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
-                            Case 11 : CellWriter.AddWeighted(_currentObs.Interval.DiffB, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
-                            Case 12 : CellWriter.AddWeighted(_currentObs.Interval.DiffY, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
-                            Case 13 : CellWriter.AddWeighted(_currentObs.Interval.CooksD, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
-                            Case 14 : CellWriter.AddWeighted(_currentObs.Interval.CovRatio, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 1 : CellWriter.AddWeighted(_currentObs.Pred.Y, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 2 : CellWriter.AddWeighted(_currentObs.Pred.Resid, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 3 : CellWriter.AddWeighted(_currentObs.Pred.MeanLimits.SE, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 4 : CellWriter.AddWeighted(_currentObs.Pred.MeanLimits.Lower, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 5 : CellWriter.AddWeighted(_currentObs.Pred.MeanLimits.Upper, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 6 : CellWriter.AddWeighted(_currentObs.Pred.PredLimits.SE, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 7 : CellWriter.AddWeighted(_currentObs.Pred.PredLimits.Lower, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 8 : CellWriter.AddWeighted(_currentObs.Pred.PredLimits.Upper, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 9 : CellWriter.AddWeighted(_currentObs.Pred.DiffP, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 10 : CellWriter.AddWeighted(_currentObs.Pred.Hat, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 11 : CellWriter.AddWeighted(_currentObs.Pred.DiffB, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 12 : CellWriter.AddWeighted(_currentObs.Pred.DiffY, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 13 : CellWriter.AddWeighted(_currentObs.Pred.CooksD, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 14 : CellWriter.AddWeighted(_currentObs.Pred.CovRatio, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
                             Case 15
                                 If _modelResults.Rob.Active <> 0 Then
                                     CellWriter.AddWeighted(_currentObs.RobPredSE, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
@@ -166,7 +166,7 @@ Partial Friend NotInheritable Class ReportBuilder24
                                 ' kept (NoInt=0), term 0 goes in FCol itself.
                                 For _firstIndex = _modelResults.Mdl.NoInt To _modelResults.Nax
                                     _labelDecimals = _modelResults.i(_firstIndex)
-                                    CellWriter.AddWeighted(_currentObs.Interval.DfBetas(_labelDecimals), _cursorIndex, _modelResults.S.SV(_rowIndex).FCol + _firstIndex - _modelResults.Mdl.NoInt)
+                                    CellWriter.AddWeighted(_currentObs.Pred.DfBetas(_labelDecimals), _cursorIndex, _modelResults.S.SV(_rowIndex).FCol + _firstIndex - _modelResults.Mdl.NoInt)
                                 Next _firstIndex
                             Case 19
                                 For _firstIndex = 1 To _modelResults.Nax

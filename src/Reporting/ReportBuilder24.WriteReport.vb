@@ -100,16 +100,16 @@ Partial Friend NotInheritable Class ReportBuilder24
                         _linesOnPage = _linesOnPage + 1
                         _rowValues(1) = System.Math.Abs(_cursorIndex)
                         _rowValues(2) = ValueFormatter.FormatValue(_currentObs.PredictedValue, _modelResults.Fmt(14))
-                        _rowValues(3) = ValueFormatter.FormatValue(_currentObs.Interval.FitStdError, _modelResults.Fmt(14))
+                        _rowValues(3) = ValueFormatter.FormatValue(_currentObs.Pred.FitStdError, _modelResults.Fmt(14))
                         ' The standard error cell uses format 11; the other value cells use format
                         ' 14.
-                        _rowValues(4) = ValueFormatter.FormatValue(_currentObs.Interval.BaselineTerm.SE, _modelResults.Fmt(11))
-                        _rowValues(5) = ValueFormatter.FormatValue(_currentObs.Interval.BaselineTerm.Lower, _modelResults.Fmt(14))
-                        _rowValues(6) = ValueFormatter.FormatValue(_currentObs.Interval.BaselineTerm.Upper, _modelResults.Fmt(14))
+                        _rowValues(4) = ValueFormatter.FormatValue(_currentObs.Pred.MeanLimits.SE, _modelResults.Fmt(11))
+                        _rowValues(5) = ValueFormatter.FormatValue(_currentObs.Pred.MeanLimits.Lower, _modelResults.Fmt(14))
+                        _rowValues(6) = ValueFormatter.FormatValue(_currentObs.Pred.MeanLimits.Upper, _modelResults.Fmt(14))
                         ReportPrinter.Invoke(_rowValues(1), DecimalPlaces, _rowValues(2), DecimalPlaces, _rowValues(3), DecimalPlaces, _rowValues(4), DecimalPlaces, _rowValues(5), DecimalPlaces, _rowValues(6), DecimalPlaces, _header)
                     End If
                 Case 2
-                    ' Same layout as table 1, filled from AlternateBounds instead of BaselineTerm.
+                    ' Same layout as table 1, filled from PredLimits instead of MeanLimits.
                     If (_modelResults.AllRows >= 1) Or (_currentObs.PredictedValue = -1.7E+308) Then
                         RowCount = RowCount + 1
                         If RowCount > ROWS Then Exit For
@@ -131,10 +131,10 @@ Partial Friend NotInheritable Class ReportBuilder24
                         _linesOnPage = _linesOnPage + 1
                         _rowValues(1) = System.Math.Abs(_cursorIndex)
                         _rowValues(2) = ValueFormatter.FormatValue(_currentObs.PredictedValue, _modelResults.Fmt(14))
-                        _rowValues(3) = ValueFormatter.FormatValue(_currentObs.Interval.FitStdError, _modelResults.Fmt(14))
-                        _rowValues(4) = ValueFormatter.FormatValue(_currentObs.Interval.AlternateBounds.SE, _modelResults.Fmt(11))
-                        _rowValues(5) = ValueFormatter.FormatValue(_currentObs.Interval.AlternateBounds.Lower, _modelResults.Fmt(14))
-                        _rowValues(6) = ValueFormatter.FormatValue(_currentObs.Interval.AlternateBounds.Upper, _modelResults.Fmt(14))
+                        _rowValues(3) = ValueFormatter.FormatValue(_currentObs.Pred.FitStdError, _modelResults.Fmt(14))
+                        _rowValues(4) = ValueFormatter.FormatValue(_currentObs.Pred.PredLimits.SE, _modelResults.Fmt(11))
+                        _rowValues(5) = ValueFormatter.FormatValue(_currentObs.Pred.PredLimits.Lower, _modelResults.Fmt(14))
+                        _rowValues(6) = ValueFormatter.FormatValue(_currentObs.Pred.PredLimits.Upper, _modelResults.Fmt(14))
                         ReportPrinter.Invoke(_rowValues(1), DecimalPlaces, _rowValues(2), DecimalPlaces, _rowValues(3), DecimalPlaces, _rowValues(4), DecimalPlaces, _rowValues(5), DecimalPlaces, _rowValues(6), DecimalPlaces, _header)
                     End If
                 Case 3
@@ -158,17 +158,17 @@ Partial Friend NotInheritable Class ReportBuilder24
                         _linesOnPage = _linesOnPage + 1
                         _rowValues(1) = System.Math.Abs(_cursorIndex)
                         _rowValues(2) = ValueFormatter.FormatValue(_currentObs.PredictedValue, _modelResults.Fmt(14))
-                        _rowValues(3) = ValueFormatter.FormatValue(_currentObs.Interval.FitStdError, _modelResults.Fmt(14))
-                        _rowValues(4) = ValueFormatter.FormatValue(_currentObs.Interval.Residual, _modelResults.Fmt(14))
+                        _rowValues(3) = ValueFormatter.FormatValue(_currentObs.Pred.FitStdError, _modelResults.Fmt(14))
+                        _rowValues(4) = ValueFormatter.FormatValue(_currentObs.Pred.Residual, _modelResults.Fmt(14))
                         ' A negative variance leaves cell 6 blank.
-                        If _currentObs.Interval.ResidualVariance >= 0 Then
-                            _rowValues(6) = ValueFormatter.FormatValue(System.Math.Sqrt(System.Math.Abs(_currentObs.Interval.ResidualVariance)), _modelResults.Fmt(6))
+                        If _currentObs.Pred.ResidualVariance >= 0 Then
+                            _rowValues(6) = ValueFormatter.FormatValue(System.Math.Sqrt(System.Math.Abs(_currentObs.Pred.ResidualVariance)), _modelResults.Fmt(6))
                         End If
                         ' Percent error is |residual / predicted| * 100, e.g. residual -2.5 at
                         ' predicted 50 gives 5. It is skipped, leaving cell 5 blank, when the
                         ' predicted value is within Epsilon of zero or either value is the marker.
-                        If System.Math.Abs(_currentObs.PredictedValue) > ReportSettings.Epsilon And Not (_currentObs.PredictedValue = -1.7E+308) And Not (_currentObs.Interval.Residual = -1.7E+308) Then
-                            _rowValues(5) = System.Math.Abs(_currentObs.Interval.Residual / _currentObs.PredictedValue) * 100
+                        If System.Math.Abs(_currentObs.PredictedValue) > ReportSettings.Epsilon And Not (_currentObs.PredictedValue = -1.7E+308) And Not (_currentObs.Pred.Residual = -1.7E+308) Then
+                            _rowValues(5) = System.Math.Abs(_currentObs.Pred.Residual / _currentObs.PredictedValue) * 100
                             _rowValues(5) = ValueFormatter.FormatValue(_rowValues(5), _modelResults.Fmt(7))
                         End If
                         ReportPrinter.Invoke(_rowValues(1), DecimalPlaces, _rowValues(2), DecimalPlaces, _rowValues(3), DecimalPlaces, _rowValues(4), DecimalPlaces, _rowValues(5), DecimalPlaces, _rowValues(6), DecimalPlaces, _header)
@@ -177,7 +177,7 @@ Partial Friend NotInheritable Class ReportBuilder24
                     ' And binds tighter than Or: with AllRows 0 a row prints only when |RStudent|
                     ' exceeds 2 and RStudent is not the marker; with AllRows 1 or more every row
                     ' prints.
-                    If (_modelResults.AllRows >= 1) Or (System.Math.Abs(_currentObs.Interval.RStudent) > 2) And Not (_currentObs.Interval.RStudent = -1.7E+308) Then
+                    If (_modelResults.AllRows >= 1) Or (System.Math.Abs(_currentObs.Pred.RStudent) > 2) And Not (_currentObs.Pred.RStudent = -1.7E+308) Then
                         RowCount = RowCount + 1
                         If RowCount > ROWS Then Exit For
                         If _linesOnPage = 0 Then
@@ -200,12 +200,12 @@ Partial Friend NotInheritable Class ReportBuilder24
                         End If
                         _linesOnPage = _linesOnPage + 1
                         _rowValues(1) = System.Math.Abs(_cursorIndex)
-                        _rowValues(2) = ValueFormatter.FormatValue(_currentObs.Interval.StandardizedResidual, _modelResults.Fmt(14))
-                        _rowValues(3) = ValueFormatter.FormatValue(_currentObs.Interval.RStudent, _modelResults.Fmt(14))
-                        _rowValues(4) = ValueFormatter.FormatValue(_currentObs.Interval.HatDiagonal, _modelResults.Fmt(2))
-                        _rowValues(5) = ValueFormatter.FormatValue(_currentObs.Interval.CooksD, _modelResults.Fmt(2))
-                        _rowValues(6) = ValueFormatter.FormatValue(_currentObs.Interval.Dffits, _modelResults.Fmt(14))
-                        _rowValues(7) = ValueFormatter.FormatValue(_currentObs.Interval.CovRatio, _modelResults.Fmt(7))
+                        _rowValues(2) = ValueFormatter.FormatValue(_currentObs.Pred.StandardizedResidual, _modelResults.Fmt(14))
+                        _rowValues(3) = ValueFormatter.FormatValue(_currentObs.Pred.RStudent, _modelResults.Fmt(14))
+                        _rowValues(4) = ValueFormatter.FormatValue(_currentObs.Pred.HatDiagonal, _modelResults.Fmt(2))
+                        _rowValues(5) = ValueFormatter.FormatValue(_currentObs.Pred.CooksD, _modelResults.Fmt(2))
+                        _rowValues(6) = ValueFormatter.FormatValue(_currentObs.Pred.Dffits, _modelResults.Fmt(14))
+                        _rowValues(7) = ValueFormatter.FormatValue(_currentObs.Pred.CovRatio, _modelResults.Fmt(7))
                         ReportPrinter.WriteRow(_rowValues(1), DecimalPlaces, _rowValues(2), DecimalPlaces, _rowValues(3), DecimalPlaces, _rowValues(4), DecimalPlaces, _rowValues(5), DecimalPlaces, _rowValues(6), DecimalPlaces, _rowValues(7), DecimalPlaces, _header)
                     End If
                 Case 5

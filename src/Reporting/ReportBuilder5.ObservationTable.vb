@@ -87,7 +87,7 @@ Namespace Reporting
                     Case 1
                         ' When AllRows is 0, only rows whose Predicted equals -1.7E+308 are
                         ' listed. Any AllRows of 1 or more lists every row.
-                        If (_model.AllRows >= 1) Or (_currentRow.Predicted = -1.7E+308) Then
+                        If (_model.AllRows >= 1) Or (_currentRow.ActualY = -1.7E+308) Then
 
                             lineCount = lineCount + 1
 
@@ -125,17 +125,17 @@ Namespace Reporting
                             _rowValues(1) = Math.Abs(_sectionCount2)
 
                             ' Format statistics
-                            _rowValues(2) = ValueFormatter.FormatValue(_currentRow.Predicted, _model.Fmt(14))
-                            _rowValues(3) = ValueFormatter.FormatValue(_currentRow.Interval.StdError, _model.Fmt(14))
-                            _rowValues(4) = ValueFormatter.FormatValue(_currentRow.Interval.BaselineTerm.SE, _model.Fmt(11))
-                            _rowValues(5) = ValueFormatter.FormatValue(_currentRow.Interval.BaselineTerm.Lower, _model.Fmt(14))
-                            _rowValues(6) = ValueFormatter.FormatValue(_currentRow.Interval.BaselineTerm.Upper, _model.Fmt(14))
+                            _rowValues(2) = ValueFormatter.FormatValue(_currentRow.ActualY, _model.Fmt(14))
+                            _rowValues(3) = ValueFormatter.FormatValue(_currentRow.Pred.Residual, _model.Fmt(14))
+                            _rowValues(4) = ValueFormatter.FormatValue(_currentRow.Pred.MeanLimits.SE, _model.Fmt(11))
+                            _rowValues(5) = ValueFormatter.FormatValue(_currentRow.Pred.MeanLimits.Lower, _model.Fmt(14))
+                            _rowValues(6) = ValueFormatter.FormatValue(_currentRow.Pred.MeanLimits.Upper, _model.Fmt(14))
 
                             'Print this line of the table.
                             ReportPrinter.Invoke(_rowValues(1), _sectionNumber, _rowValues(2), _sectionNumber, _rowValues(3), _sectionNumber, _rowValues(4), _sectionNumber, _rowValues(5), _sectionNumber, _rowValues(6), _sectionNumber, _header)
                         End If
                     Case 2
-                        If (_model.AllRows >= 1) Or (_currentRow.Predicted = -1.7E+308) Then
+                        If (_model.AllRows >= 1) Or (_currentRow.ActualY = -1.7E+308) Then
 
                             lineCount = lineCount + 1
 
@@ -164,17 +164,17 @@ Namespace Reporting
                             _rowValues(1) = Math.Abs(_sectionCount2)
 
                             ' Format statistics
-                            _rowValues(2) = ValueFormatter.FormatValue(_currentRow.Predicted, _model.Fmt(14))
-                            _rowValues(3) = ValueFormatter.FormatValue(_currentRow.Interval.StdError, _model.Fmt(14))
-                            _rowValues(4) = ValueFormatter.FormatValue(_currentRow.Interval.AlternateBounds.SE, _model.Fmt(11))
-                            _rowValues(5) = ValueFormatter.FormatValue(_currentRow.Interval.AlternateBounds.Lower, _model.Fmt(14))
-                            _rowValues(6) = ValueFormatter.FormatValue(_currentRow.Interval.AlternateBounds.Upper, _model.Fmt(14))
+                            _rowValues(2) = ValueFormatter.FormatValue(_currentRow.ActualY, _model.Fmt(14))
+                            _rowValues(3) = ValueFormatter.FormatValue(_currentRow.Pred.Residual, _model.Fmt(14))
+                            _rowValues(4) = ValueFormatter.FormatValue(_currentRow.Pred.PredLimits.SE, _model.Fmt(11))
+                            _rowValues(5) = ValueFormatter.FormatValue(_currentRow.Pred.PredLimits.Lower, _model.Fmt(14))
+                            _rowValues(6) = ValueFormatter.FormatValue(_currentRow.Pred.PredLimits.Upper, _model.Fmt(14))
 
                             'Print this line of the table.
                             ReportPrinter.Invoke(_rowValues(1), _sectionNumber, _rowValues(2), _sectionNumber, _rowValues(3), _sectionNumber, _rowValues(4), _sectionNumber, _rowValues(5), _sectionNumber, _rowValues(6), _sectionNumber, _header)
                         End If
                     Case 3
-                        If (_model.AllRows >= 1) Or (_currentRow.Predicted = -1.7E+308) Then
+                        If (_model.AllRows >= 1) Or (_currentRow.ActualY = -1.7E+308) Then
 
                             lineCount = lineCount + 1
 
@@ -202,22 +202,22 @@ Namespace Reporting
                             _rowValues(1) = Math.Abs(_sectionCount2)
 
                             ' Format statistics
-                            _rowValues(2) = ValueFormatter.FormatValue(_currentRow.Predicted, _model.Fmt(14))
-                            _rowValues(3) = ValueFormatter.FormatValue(_currentRow.Interval.StdError, _model.Fmt(14))
-                            _rowValues(4) = ValueFormatter.FormatValue(_currentRow.Interval.Residual, _model.Fmt(14))
+                            _rowValues(2) = ValueFormatter.FormatValue(_currentRow.ActualY, _model.Fmt(14))
+                            _rowValues(3) = ValueFormatter.FormatValue(_currentRow.Pred.Residual, _model.Fmt(14))
+                            _rowValues(4) = ValueFormatter.FormatValue(_currentRow.Pred.Residual, _model.Fmt(14))
 
-                            If (_currentRow.Interval.Variance >= 0) Then
+                            If (_currentRow.Pred.Variance >= 0) Then
                                 ' Negative variances leave this cell empty. Math.Abs only guards
                                 ' the square root.
-                                _rowValues(6) = ValueFormatter.FormatValue(Math.Sqrt(Math.Abs(_currentRow.Interval.Variance)), _model.Fmt(6))
+                                _rowValues(6) = ValueFormatter.FormatValue(Math.Sqrt(Math.Abs(_currentRow.Pred.Variance)), _model.Fmt(6))
                             End If
 
                             ' The percentage is only computed when |Predicted| exceeds Epsilon and
                             ' neither value is -1.7E+308, which keeps the division away from zero.
                             ' For example, a residual of -3 and a predicted value of 60 give 5.
                             ' Otherwise this cell stays empty.
-                            If (Math.Abs(_currentRow.Predicted) > ReportSettings.Epsilon) And (_currentRow.Predicted <> -1.7E+308) And (_currentRow.Interval.Residual <> -1.7E+308) Then
-                                _rowValues(5) = Math.Abs(_currentRow.Interval.Residual / _currentRow.Predicted) * 100
+                            If (Math.Abs(_currentRow.ActualY) > ReportSettings.Epsilon) And (_currentRow.ActualY <> -1.7E+308) And (_currentRow.Pred.Residual <> -1.7E+308) Then
+                                _rowValues(5) = Math.Abs(_currentRow.Pred.Residual / _currentRow.ActualY) * 100
                                 _rowValues(5) = ValueFormatter.FormatValue(_rowValues(5), _model.Fmt(7))
                             End If
 
@@ -228,7 +228,7 @@ Namespace Reporting
                         ' And binds tighter than Or here. So when AllRows is 0, a row is listed
                         ' only if |RStudent| exceeds 2 and RStudent is not the -1.7E+308 value.
                         ' When AllRows is 1 or more, every row is listed.
-                        If (_model.AllRows >= 1) Or (Math.Abs(_currentRow.Interval.RStudent) > 2) And (_currentRow.Interval.RStudent <> -1.7E+308) Then
+                        If (_model.AllRows >= 1) Or (Math.Abs(_currentRow.Pred.RStudent) > 2) And (_currentRow.Pred.RStudent <> -1.7E+308) Then
 
                             lineCount = lineCount + 1
 
@@ -256,12 +256,12 @@ Namespace Reporting
                             _rowValues(1) = Math.Abs(_sectionCount2)
 
                             ' Format statistics
-                            _rowValues(2) = ValueFormatter.FormatValue(_currentRow.Interval.Observed, _model.Fmt(14))
-                            _rowValues(3) = ValueFormatter.FormatValue(_currentRow.Interval.RStudent, _model.Fmt(14))
-                            _rowValues(4) = ValueFormatter.FormatValue(_currentRow.Interval.Leverage, _model.Fmt(2))
-                            _rowValues(5) = ValueFormatter.FormatValue(_currentRow.Interval.CooksD, _model.Fmt(2))
-                            _rowValues(6) = ValueFormatter.FormatValue(_currentRow.Interval.DfFits, _model.Fmt(14))
-                            _rowValues(7) = ValueFormatter.FormatValue(_currentRow.Interval.CovRatio, _model.Fmt(7))
+                            _rowValues(2) = ValueFormatter.FormatValue(_currentRow.Pred.StdResidual, _model.Fmt(14))
+                            _rowValues(3) = ValueFormatter.FormatValue(_currentRow.Pred.RStudent, _model.Fmt(14))
+                            _rowValues(4) = ValueFormatter.FormatValue(_currentRow.Pred.Leverage, _model.Fmt(2))
+                            _rowValues(5) = ValueFormatter.FormatValue(_currentRow.Pred.CooksD, _model.Fmt(2))
+                            _rowValues(6) = ValueFormatter.FormatValue(_currentRow.Pred.DfFits, _model.Fmt(14))
+                            _rowValues(7) = ValueFormatter.FormatValue(_currentRow.Pred.CovRatio, _model.Fmt(7))
 
                             'Print this line of the table.
                             ReportPrinter.WriteRow(_rowValues(1), _sectionNumber, _rowValues(2), _sectionNumber, _rowValues(3), _sectionNumber, _rowValues(4), _sectionNumber, _rowValues(5), _sectionNumber, _rowValues(6), _sectionNumber, _rowValues(7), _sectionNumber, _header)

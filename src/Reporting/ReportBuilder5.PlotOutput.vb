@@ -168,11 +168,11 @@ Namespace Reporting
                             ' Problem 1 pairs each row's Predicted (Y) with the Predicted of the
                             ' previous used row (X, held in _correlation). A point needs both
                             ' values to be present.
-                            If Not (_correlation = -1.7E+308) And Not (_currentRow.RawRowData.Predicted = -1.7E+308) Then
+                            If Not (_correlation = -1.7E+308) And Not (_currentRow.Pred.Predicted = -1.7E+308) Then
 
                                 m = m + 1
                                 With PlotArray(m)
-                                    .Y = _currentRow.RawRowData.Predicted
+                                    .Y = _currentRow.Pred.Predicted
                                     .X = _correlation
                                     .Group = 1
                                     .W = 1
@@ -182,12 +182,12 @@ Namespace Reporting
                             End If
                             ' This runs even when the point was skipped, so a missing Predicted
                             ' becomes the X for the next row and that row is skipped too.
-                            _correlation = _currentRow.RawRowData.Predicted
+                            _correlation = _currentRow.Pred.Predicted
 
                         Case 2  'Plot of residual vs row number
                             m = m + 1
                             With PlotArray(m)
-                                .Y = _currentRow.RawRowData.Predicted
+                                .Y = _currentRow.Pred.Predicted
                                 .X = IdX
                                 .Group = 1
                                 .W = 1
@@ -198,11 +198,11 @@ Namespace Reporting
                         Case 3  'Plot of residual vs Leverage
                             ' Only rows whose leverage is above _minX are plotted. The same filter
                             ' is used in Problem 6.
-                            If _currentRow.RawRowData.Leverage > _minX Then
+                            If _currentRow.Pred.Leverage > _minX Then
                                 m = m + 1
                                 With PlotArray(m)
-                                    .Y = _currentRow.RawRowData.Residual
-                                    .X = _currentRow.RawRowData.Leverage
+                                    .Y = _currentRow.Pred.Residual
+                                    .X = _currentRow.Pred.Leverage
                                     .Group = 1
                                     .W = 1
                                     .F = 1
@@ -213,8 +213,8 @@ Namespace Reporting
                         Case 4  'Plot of residual vs Actual
                             m = m + 1
                             With PlotArray(m)
-                                .Y = _currentRow.RawRowData.Predicted
-                                .X = _currentRow.RawRowData.Actual
+                                .Y = _currentRow.Pred.Predicted
+                                .X = _currentRow.Pred.Actual
                                 .Group = 1
                                 .W = 1
                                 .F = 1
@@ -224,10 +224,10 @@ Namespace Reporting
                         Case 5  'Plot of residual vs x-value.
                             m = m + 1
                             With PlotArray(m)
-                                .Y = _currentRow.RawRowData.Predicted
+                                .Y = _currentRow.Pred.Predicted
                                 ' Xd(i) uses the same i that chose the X label, so the axis and
                                 ' the data refer to the same term.
-                                .X = _currentRow.A16.Xd(i)
+                                .X = _currentRow.Obs.Xd(i)
                                 .Group = 1
                                 .W = 1
                                 .F = 1
@@ -235,11 +235,11 @@ Namespace Reporting
                             End With
 
                         Case 6  'Plot of response vs x-value.
-                            If _currentRow.RawRowData.Leverage > _minX Then
+                            If _currentRow.Pred.Leverage > _minX Then
                                 m = m + 1
                                 With PlotArray(m)
-                                    .Y = _currentRow.RawRowData.Residual
-                                    .X = _currentRow.A16.Xd(i)
+                                    .Y = _currentRow.Pred.Residual
+                                    .X = _currentRow.Obs.Xd(i)
                                     .Group = 1
                                     .W = 1
                                     .F = 1
@@ -250,12 +250,12 @@ Namespace Reporting
                         Case 7  'Plot of response vs x-value.
                             m = m + 1
                             With PlotArray(m)
-                                .X = _currentRow.A16.Xd(i)
+                                .X = _currentRow.Obs.Xd(i)
                                 ' This adds the coefficient's share back onto Predicted for the
                                 ' partial plot. For example, Predicted 0.5, Beta(i) 2 and X 3 give
                                 ' Y = 6.5. .X must be set before this line because it is read
                                 ' here.
-                                .Y = _currentRow.RawRowData.Predicted + (_model.Mat.Beta(i) * .X)
+                                .Y = _currentRow.Pred.Predicted + (_model.Mat.Beta(i) * .X)
                                 .Group = 1
                                 .W = 1
                                 .F = 1
@@ -264,11 +264,11 @@ Namespace Reporting
 
                         Case 8  'scatter plot
                             ' Rows whose Other value is missing are skipped.
-                            If _currentRow.Other <> -1.7E+308 Then
+                            If _currentRow.ActualY <> -1.7E+308 Then
                                 m = m + 1
                                 With PlotArray(m)
-                                    .Y = _currentRow.Other
-                                    .X = _currentRow.A16.Xd(i)
+                                    .Y = _currentRow.ActualY
+                                    .X = _currentRow.Obs.Xd(i)
                                     .Group = 1
                                     .W = 1
                                     .F = 1

@@ -141,10 +141,10 @@ Partial Friend NotInheritable Class ReportBuilder6
 					RegressionEngine2.ComputePrediction(row, _currentObservation, _regressionModel)
 					Select Case plotType
 						Case 1 '1 Y vs Predicted Y
-							If _maxX <> -1.7E+308 And _currentObservation.Fit.Pred <> -1.7E+308 Then
+							If _maxX <> -1.7E+308 And _currentObservation.Fit.Residual <> -1.7E+308 Then
 								pointCount = pointCount + 1
 								With points(pointCount)
-									.Y = _currentObservation.Fit.Pred
+									.Y = _currentObservation.Fit.Residual
 									.X = _maxX
 									.Group = 1
 									.W = 1
@@ -156,11 +156,11 @@ Partial Friend NotInheritable Class ReportBuilder6
 							' prediction therefore suppresses both its own point and the next
 							' row's point. Example: with predictions 4, missing, 6, 7, the only
 							' point is (6, 7).
-							_maxX = _currentObservation.Fit.Pred
+							_maxX = _currentObservation.Fit.Residual
 						Case 2 '2 RowNumber
 							pointCount = pointCount + 1
 							With points(pointCount)
-								.Y = _currentObservation.Fit.Pred
+								.Y = _currentObservation.Fit.Residual
 								.X = row
 								.Group = 1
 								.W = 1
@@ -171,11 +171,11 @@ Partial Friend NotInheritable Class ReportBuilder6
 							' Plot types 3 and 6 keep only rows whose studentized residual exceeds
 							' _cutoffValue. The other types keep every used row, apart from the
 							' missing checks in types 1 and 8.
-							If _currentObservation.Fit.Sres > _cutoffValue Then
+							If _currentObservation.Fit.Yhat > _cutoffValue Then
 								pointCount = pointCount + 1
 								With points(pointCount)
 									.Y = _currentObservation.Fit.Res
-									.X = _currentObservation.Fit.Sres
+									.X = _currentObservation.Fit.Yhat
 									.Group = 1
 									.W = 1
 									.F = 1
@@ -185,8 +185,8 @@ Partial Friend NotInheritable Class ReportBuilder6
 						Case 4 '4 Pred Limit and Predicted Y
 							pointCount = pointCount + 1
 							With points(pointCount)
-								.Y = _currentObservation.Fit.Pred
-								.X = _currentObservation.Fit.ZPred
+								.Y = _currentObservation.Fit.Residual
+								.X = _currentObservation.Fit.Yhat
 								.Group = 1
 								.W = 1
 								.F = 1
@@ -195,7 +195,7 @@ Partial Friend NotInheritable Class ReportBuilder6
 						Case 5 '5 Y vs one of the Model Xds
 							pointCount = pointCount + 1
 							With points(pointCount)
-								.Y = _currentObservation.Fit.Pred
+								.Y = _currentObservation.Fit.Residual
 								.X = _currentObservation.MLObs.Xd(variableIndex)
 								.Group = 1
 								.W = 1
@@ -203,7 +203,7 @@ Partial Friend NotInheritable Class ReportBuilder6
 								.Text = CStr(row)
 							End With
 						Case 6 '6 One of the Model Xds and the Residuals
-							If _currentObservation.Fit.Sres > _cutoffValue Then
+							If _currentObservation.Fit.Yhat > _cutoffValue Then
 								pointCount = pointCount + 1
 								With points(pointCount)
 									.Y = _currentObservation.Fit.Res
@@ -220,7 +220,7 @@ Partial Friend NotInheritable Class ReportBuilder6
 								' X must be assigned before Y, because Y reads .X. Example: Pred
 								' 10, Beta 2, X 3 gives Y = 16.
 								.X = _currentObservation.MLObs.Xd(variableIndex)
-								.Y = _currentObservation.Fit.Pred + _regressionModel.Mat.Beta(variableIndex) * .X
+								.Y = _currentObservation.Fit.Residual + _regressionModel.Mat.Beta(variableIndex) * .X
 								.Group = 1
 								.W = 1
 								.F = 1

@@ -73,7 +73,7 @@ Friend NotInheritable Partial Class ReportBuilder6
                 Case 1
                     ' Unless AllRows is 1, only observations whose Result equals -1.7E+308 are
                     ' printed.
-                    If _regressionModel.AllRows = 1 Or _currentObservation.Result = -1.7E+308 Then
+                    If _regressionModel.AllRows = 1 Or _currentObservation.ActualY = -1.7E+308 Then
                         ' The header is built only before the first row printed since the count
                         ' was last zeroed.
                         If _linesOnPage = 0 Then
@@ -81,45 +81,45 @@ Friend NotInheritable Partial Class ReportBuilder6
                         End If
                         _linesOnPage = _linesOnPage + 1
                         _rowValues(1) = System.Math.Abs(_responseCount)
-                        _rowValues(2) = ValueFormatter.FormatValue(_currentObservation.Result, _regressionModel.FmtY)
-                        _rowValues(3) = ValueFormatter.FormatValue(_currentObservation.Interval.Mean, _regressionModel.FmtY)
-                        _rowValues(4) = ValueFormatter.FormatValue(_currentObservation.Interval.BaselineTerm.SE, _regressionModel.FmtY)
-                        _rowValues(5) = ValueFormatter.FormatValue(_currentObservation.Interval.BaselineTerm.Lower, _regressionModel.FmtY)
-                        _rowValues(6) = ValueFormatter.FormatValue(_currentObservation.Interval.BaselineTerm.Upper, _regressionModel.FmtY)
+                        _rowValues(2) = ValueFormatter.FormatValue(_currentObservation.ActualY, _regressionModel.FmtY)
+                        _rowValues(3) = ValueFormatter.FormatValue(_currentObservation.Pred.Mean, _regressionModel.FmtY)
+                        _rowValues(4) = ValueFormatter.FormatValue(_currentObservation.Pred.MeanLimits.SE, _regressionModel.FmtY)
+                        _rowValues(5) = ValueFormatter.FormatValue(_currentObservation.Pred.MeanLimits.Lower, _regressionModel.FmtY)
+                        _rowValues(6) = ValueFormatter.FormatValue(_currentObservation.Pred.MeanLimits.Upper, _regressionModel.FmtY)
                         ReportPrinter.Invoke(_rowValues(1), _defaultIndex, _rowValues(2), _defaultIndex, _rowValues(3), _defaultIndex, _rowValues(4), _defaultIndex, _rowValues(5), _defaultIndex, _rowValues(6), _defaultIndex, _header)
                     End If
                 Case 2
-                    If _regressionModel.AllRows = 1 Or _currentObservation.Result = -1.7E+308 Then
+                    If _regressionModel.AllRows = 1 Or _currentObservation.ActualY = -1.7E+308 Then
                         If _linesOnPage = 0 Then
                             RegressionEngine2.BuildReportHeader(1, _sampleSize, _header, _rulers, _labels2, _regressionModel)
                         End If
                         _linesOnPage = _linesOnPage + 1
                         _rowValues(1) = System.Math.Abs(_responseCount)
-                        _rowValues(2) = ValueFormatter.FormatValue(_currentObservation.Result, _regressionModel.FmtY)
-                        _rowValues(3) = ValueFormatter.FormatValue(_currentObservation.Interval.Mean, _regressionModel.FmtY)
-                        _rowValues(4) = ValueFormatter.FormatValue(_currentObservation.Interval.AlternateBounds.SE, _regressionModel.FmtY)
-                        _rowValues(5) = ValueFormatter.FormatValue(_currentObservation.Interval.AlternateBounds.Lower, _regressionModel.FmtY)
-                        _rowValues(6) = ValueFormatter.FormatValue(_currentObservation.Interval.AlternateBounds.Upper, _regressionModel.FmtY)
+                        _rowValues(2) = ValueFormatter.FormatValue(_currentObservation.ActualY, _regressionModel.FmtY)
+                        _rowValues(3) = ValueFormatter.FormatValue(_currentObservation.Pred.Mean, _regressionModel.FmtY)
+                        _rowValues(4) = ValueFormatter.FormatValue(_currentObservation.Pred.PredLimits.SE, _regressionModel.FmtY)
+                        _rowValues(5) = ValueFormatter.FormatValue(_currentObservation.Pred.PredLimits.Lower, _regressionModel.FmtY)
+                        _rowValues(6) = ValueFormatter.FormatValue(_currentObservation.Pred.PredLimits.Upper, _regressionModel.FmtY)
                         ReportPrinter.Invoke(_rowValues(1), _defaultIndex, _rowValues(2), _defaultIndex, _rowValues(3), _defaultIndex, _rowValues(4), _defaultIndex, _rowValues(5), _defaultIndex, _rowValues(6), _defaultIndex, _header)
                     End If
                 Case 3
-                    If _regressionModel.AllRows = 1 Or _currentObservation.Result = -1.7E+308 Then
+                    If _regressionModel.AllRows = 1 Or _currentObservation.ActualY = -1.7E+308 Then
                         If _linesOnPage = 0 Then
                             RegressionEngine2.BuildReportHeader(1, _sampleSize, _header, _rulers, _labels2, _regressionModel)
                         End If
                         _linesOnPage = _linesOnPage + 1
                         _rowValues(1) = System.Math.Abs(_responseCount)
-                        _rowValues(2) = ValueFormatter.FormatValue(_currentObservation.Result, _regressionModel.FmtY)
-                        _rowValues(3) = ValueFormatter.FormatValue(_currentObservation.Interval.Mean, _regressionModel.FmtY)
-                        _rowValues(4) = ValueFormatter.FormatValue(_currentObservation.Interval.SE, _regressionModel.FmtY)
+                        _rowValues(2) = ValueFormatter.FormatValue(_currentObservation.ActualY, _regressionModel.FmtY)
+                        _rowValues(3) = ValueFormatter.FormatValue(_currentObservation.Pred.Mean, _regressionModel.FmtY)
+                        _rowValues(4) = ValueFormatter.FormatValue(_currentObservation.Pred.Residual, _regressionModel.FmtY)
                         ' Column 6 is filled only when Var is non-negative; otherwise it stays
                         ' empty.
-                        If _currentObservation.Interval.Var >= 0 Then _rowValues(6) = ValueFormatter.FormatValue(System.Math.Sqrt(System.Math.Abs(_currentObservation.Interval.Var)), _regressionModel.FmtY)
+                        If _currentObservation.Pred.Var >= 0 Then _rowValues(6) = ValueFormatter.FormatValue(System.Math.Sqrt(System.Math.Abs(_currentObservation.Pred.Var)), _regressionModel.FmtY)
                         ' The percentage is |SE / Result| * 100, e.g. SE 2 and Result 40 give 5.
                         ' It is skipped when Result is within Epsilon of zero or either value
                         ' equals -1.7E+308, leaving column 5 empty.
-                        If Math.Abs(_currentObservation.Result) > ReportSettings.Epsilon And _currentObservation.Result <> -1.7E+308 And _currentObservation.Interval.SE <> -1.7E+308 Then
-                            _rowValues(5) = Math.Abs(_currentObservation.Interval.SE / _currentObservation.Result) * 100
+                        If Math.Abs(_currentObservation.ActualY) > ReportSettings.Epsilon And _currentObservation.ActualY <> -1.7E+308 And _currentObservation.Pred.Residual <> -1.7E+308 Then
+                            _rowValues(5) = Math.Abs(_currentObservation.Pred.Residual / _currentObservation.ActualY) * 100
                             _rowValues(5) = ValueFormatter.FormatValue(_rowValues(5), _regressionModel.FmtT)
                         End If
                         ReportPrinter.Invoke(_rowValues(1), _defaultIndex, _rowValues(2), _defaultIndex, _rowValues(3), _defaultIndex, _rowValues(4), _defaultIndex, _rowValues(5), _defaultIndex, _rowValues(6), _defaultIndex, _header)
@@ -128,35 +128,35 @@ Friend NotInheritable Partial Class ReportBuilder6
                     ' And binds tighter than Or, so this reads AllRows = 1 Or (|DelStudRes| > 2
                     ' And DelStudRes <> -1.7E+308). Since |-1.7E+308| is above 2, the second test
                     ' is what keeps that value out when AllRows is not 1.
-                    If _regressionModel.AllRows = 1 Or System.Math.Abs(_currentObservation.Interval.DelStudRes) > 2 And _currentObservation.Interval.DelStudRes <> -1.7E+308 Then
+                    If _regressionModel.AllRows = 1 Or System.Math.Abs(_currentObservation.Pred.DelStudRes) > 2 And _currentObservation.Pred.DelStudRes <> -1.7E+308 Then
                         If _linesOnPage = 0 Then
                             RegressionEngine2.BuildReportHeader(1, _sampleSize, _header, _rulers, _labels2, _regressionModel)
                         End If
                         _linesOnPage = _linesOnPage + 1
                         _rowValues(1) = System.Math.Abs(_responseCount)
-                        _rowValues(2) = ValueFormatter.FormatValue(_currentObservation.Interval.StudRes, _regressionModel.FmtCorr)
-                        _rowValues(3) = ValueFormatter.FormatValue(_currentObservation.Interval.DelStudRes, _regressionModel.FmtCorr)
-                        _rowValues(4) = ValueFormatter.FormatValue(_currentObservation.Interval.IMCorr, _regressionModel.FmtCorr)
-                        _rowValues(5) = ValueFormatter.FormatValue(_currentObservation.Interval.DFits, _regressionModel.FmtCorr)
-                        _rowValues(6) = ValueFormatter.FormatValue(_currentObservation.Interval.DFBeta, _regressionModel.FmtCorr)
-                        _rowValues(7) = ValueFormatter.FormatValue(_currentObservation.Interval.CookD, _regressionModel.FmtCorr)
+                        _rowValues(2) = ValueFormatter.FormatValue(_currentObservation.Pred.StudRes, _regressionModel.FmtCorr)
+                        _rowValues(3) = ValueFormatter.FormatValue(_currentObservation.Pred.DelStudRes, _regressionModel.FmtCorr)
+                        _rowValues(4) = ValueFormatter.FormatValue(_currentObservation.Pred.Leverage, _regressionModel.FmtCorr)
+                        _rowValues(5) = ValueFormatter.FormatValue(_currentObservation.Pred.DFits, _regressionModel.FmtCorr)
+                        _rowValues(6) = ValueFormatter.FormatValue(_currentObservation.Pred.CovRatio, _regressionModel.FmtCorr)
+                        _rowValues(7) = ValueFormatter.FormatValue(_currentObservation.Pred.CookD, _regressionModel.FmtCorr)
                         ' This report has seven columns, so it uses WriteRow rather than Invoke.
                         ReportPrinter.WriteRow(_rowValues(1), _defaultIndex, _rowValues(2), _defaultIndex, _rowValues(3), _defaultIndex, _rowValues(4), _defaultIndex, _rowValues(5), _defaultIndex, _rowValues(6), _defaultIndex, _rowValues(7), _defaultIndex, _header)
                     End If
                 Case 5 ' Weighted Residual
                     ' Case 5 ignores AllRows; only rows with Probability at or below WCut print.
-                    If _currentObservation.Probability <= _regressionModel.Rob.WCut Then
+                    If _currentObservation.RobustWeight <= _regressionModel.Rob.WCut Then
                         If _linesOnPage = 0 Then
                             RegressionEngine2.BuildReportHeader(1, _sampleSize, _header, _rulers, _labels2, _regressionModel)
                         End If
                         _linesOnPage = _linesOnPage + 1
                         _rowValues(1) = System.Math.Abs(_responseCount)
-                        _rowValues(2) = ValueFormatter.FormatValue(_currentObservation.Result, _regressionModel.FmtY)
-                        _rowValues(3) = ValueFormatter.FormatValue(_currentObservation.Interval.Mean, _regressionModel.FmtY)
-                        _rowValues(4) = ValueFormatter.FormatValue(_currentObservation.Interval.SE, _regressionModel.FmtY)
-                        _rowValues(6) = ValueFormatter.FormatValue(_currentObservation.Probability, _regressionModel.FmtPr)
-                        If Math.Abs(_currentObservation.Result) > ReportSettings.Epsilon And _currentObservation.Result <> -1.7E+308 And _currentObservation.Interval.SE <> -1.7E+308 Then
-                            _rowValues(5) = Math.Abs(_currentObservation.Interval.SE / _currentObservation.Result) * 100
+                        _rowValues(2) = ValueFormatter.FormatValue(_currentObservation.ActualY, _regressionModel.FmtY)
+                        _rowValues(3) = ValueFormatter.FormatValue(_currentObservation.Pred.Mean, _regressionModel.FmtY)
+                        _rowValues(4) = ValueFormatter.FormatValue(_currentObservation.Pred.Residual, _regressionModel.FmtY)
+                        _rowValues(6) = ValueFormatter.FormatValue(_currentObservation.RobustWeight, _regressionModel.FmtPr)
+                        If Math.Abs(_currentObservation.ActualY) > ReportSettings.Epsilon And _currentObservation.ActualY <> -1.7E+308 And _currentObservation.Pred.Residual <> -1.7E+308 Then
+                            _rowValues(5) = Math.Abs(_currentObservation.Pred.Residual / _currentObservation.ActualY) * 100
                             _rowValues(5) = ValueFormatter.FormatValue(_rowValues(5), _regressionModel.FmtT)
                         End If
                         ReportPrinter.Invoke(_rowValues(1), _defaultIndex, _rowValues(2), _defaultIndex, _rowValues(3), _defaultIndex, _rowValues(4), _defaultIndex, _rowValues(5), _defaultIndex, _rowValues(6), _defaultIndex, _header)

@@ -78,7 +78,7 @@ Namespace Reporting
                 For _termIndex = _residualCount To 1 Step -1
                     _values(_termIndex) = _values(_termIndex - 1)
                 Next
-                _values(0) = _currentObservation.Interval.Residual
+                _values(0) = _currentObservation.Pred.Residual
                 If _currentObservation.ActualValue <> -1.7E+308 Then
                     If _regressionModel.DfBetasFlag = 1 Then
                         For _alphaIndex = 0 To _regressionModel.NAX
@@ -86,24 +86,24 @@ Namespace Reporting
                             ' Term index 0 is stored in the last column, NAX1, instead of column
                             ' 0.
                             If _termIndex <> 0 Then
-                                _matrix(_outlierCount, _termIndex) = _currentObservation.Interval.DfBetas(_termIndex)
+                                _matrix(_outlierCount, _termIndex) = _currentObservation.Pred.DfBetas(_termIndex)
                             Else
-                                _matrix(_outlierCount, _regressionModel.NAX1) = _currentObservation.Interval.DfBetas(_termIndex)
+                                _matrix(_outlierCount, _regressionModel.NAX1) = _currentObservation.Pred.DfBetas(_termIndex)
                             End If
                         Next
                     End If
-                    _regressionModel.SumAbsResid = _regressionModel.SumAbsResid + Math.Abs(_currentObservation.Interval.Residual)
+                    _regressionModel.SumAbsResid = _regressionModel.SumAbsResid + Math.Abs(_currentObservation.Pred.Residual)
                     ' The percent-error denominator falls back from the actual value to the
                     ' prediction, and then to 1. Every used row is counted, even on the last
                     ' fallback.
                     If Math.Abs(_currentObservation.ActualValue) > ReportSettings.Epsilon Then
-                        _regressionModel.AAPError = _regressionModel.AAPError + Math.Abs(_currentObservation.Interval.Residual / _currentObservation.ActualValue)
+                        _regressionModel.AAPError = _regressionModel.AAPError + Math.Abs(_currentObservation.Pred.Residual / _currentObservation.ActualValue)
                         _regressionModel.AAPErrorN = _regressionModel.AAPErrorN + 1
-                    ElseIf Math.Abs(_currentObservation.Interval.Predicted) > ReportSettings.Epsilon Then
-                        _regressionModel.AAPError = _regressionModel.AAPError + Math.Abs(_currentObservation.Interval.Residual / _currentObservation.Interval.Predicted)
+                    ElseIf Math.Abs(_currentObservation.Pred.Predicted) > ReportSettings.Epsilon Then
+                        _regressionModel.AAPError = _regressionModel.AAPError + Math.Abs(_currentObservation.Pred.Residual / _currentObservation.Pred.Predicted)
                         _regressionModel.AAPErrorN = _regressionModel.AAPErrorN + 1
                     Else
-                        _regressionModel.AAPError = _regressionModel.AAPError + Math.Abs(_currentObservation.Interval.Residual)
+                        _regressionModel.AAPError = _regressionModel.AAPError + Math.Abs(_currentObservation.Pred.Residual)
                         _regressionModel.AAPErrorN = _regressionModel.AAPErrorN + 1
                     End If
                     For _termIndex = 0 To _residualCount
@@ -116,23 +116,23 @@ Namespace Reporting
                     ' PRESS residuals are only accumulated for leverage strictly between Epsilon
                     ' and 1, because e/(1-h) is undefined at h = 1. The Durbin-Watson sums use the
                     ' same subset of rows.
-                    If _currentObservation.Interval.Leverage > ReportSettings.Epsilon And _currentObservation.Interval.Leverage < 1 Then
-                        _tolerance = _currentObservation.Interval.PressResidual
-                        _regressionModel.PressAbs = _regressionModel.PressAbs + Math.Abs(_currentObservation.Interval.PressResidual)
-                        _regressionModel.Press = _regressionModel.Press + _currentObservation.Interval.PressResidual ^ 2
-                        _threshold += _currentObservation.Interval.Residual ^ 2
+                    If _currentObservation.Pred.Leverage > ReportSettings.Epsilon And _currentObservation.Pred.Leverage < 1 Then
+                        _tolerance = _currentObservation.Pred.PressResidual
+                        _regressionModel.PressAbs = _regressionModel.PressAbs + Math.Abs(_currentObservation.Pred.PressResidual)
+                        _regressionModel.Press = _regressionModel.Press + _currentObservation.Pred.PressResidual ^ 2
+                        _threshold += _currentObservation.Pred.Residual ^ 2
                         If _sumSquares <> -1.7E+308 Then
                             ' Sum of squared differences between successive used residuals. It is
                             ' the numerator of Durbin-Watson; _threshold is the denominator.
-                            _weight += (_currentObservation.Interval.Residual - _sumSquares) ^ 2
+                            _weight += (_currentObservation.Pred.Residual - _sumSquares) ^ 2
                         End If
-                        _sumSquares = _currentObservation.Interval.Residual
+                        _sumSquares = _currentObservation.Pred.Residual
                     End If
                     ' Non-missing residuals are packed from index 1. NumNoMissResid is both the
                     ' count and the last filled slot.
-                    If _currentObservation.Interval.Residual <> -1.7E+308 Then
+                    If _currentObservation.Pred.Residual <> -1.7E+308 Then
                         _regressionModel.NumNoMissResid = _regressionModel.NumNoMissResid + 1
-                        _regressionModel.A.Resid(_regressionModel.NumNoMissResid) = _currentObservation.Interval.Residual
+                        _regressionModel.A.Resid(_regressionModel.NumNoMissResid) = _currentObservation.Pred.Residual
                     End If
                 ElseIf _regressionModel.DfBetasFlag = 1 Then
                     For _alphaIndex = 0 To _regressionModel.NAX
@@ -148,33 +148,33 @@ Namespace Reporting
                         If _regressionModel.S.SV(_termIndex).Active = 1 Then
                             Select Case _termIndex
                                 Case 1
-                                    CellWriter.AddWeighted(_currentObservation.Interval.Predicted, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.AddWeighted(_currentObservation.Pred.Predicted, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 2
-                                    CellWriter.AddWeighted(_currentObservation.Interval.Residual, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.AddWeighted(_currentObservation.Pred.Residual, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 3
-                                    CellWriter.AddWeighted(_currentObservation.Interval.BaselineTerm.SE, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.AddWeighted(_currentObservation.Pred.MeanLimits.SE, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 4
-                                    CellWriter.AddWeighted(_currentObservation.Interval.BaselineTerm.Lower, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.AddWeighted(_currentObservation.Pred.MeanLimits.Lower, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 5
-                                    CellWriter.AddWeighted(_currentObservation.Interval.BaselineTerm.Upper, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.AddWeighted(_currentObservation.Pred.MeanLimits.Upper, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 6
-                                    CellWriter.AddWeighted(_currentObservation.Interval.AlternateBounds.SE, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.AddWeighted(_currentObservation.Pred.PredLimits.SE, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 7
-                                    CellWriter.AddWeighted(_currentObservation.Interval.AlternateBounds.Lower, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.AddWeighted(_currentObservation.Pred.PredLimits.Lower, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 8
-                                    CellWriter.AddWeighted(_currentObservation.Interval.AlternateBounds.Upper, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.AddWeighted(_currentObservation.Pred.PredLimits.Upper, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 9
-                                    CellWriter.AddWeighted(_currentObservation.Interval.StandardizedResidual, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.AddWeighted(_currentObservation.Pred.StandardizedResidual, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 10
-                                    CellWriter.AddWeighted(_currentObservation.Interval.Leverage, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.AddWeighted(_currentObservation.Pred.Leverage, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 11
-                                    CellWriter.AddWeighted(_currentObservation.Interval.RStudent, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.AddWeighted(_currentObservation.Pred.RStudent, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 12
-                                    CellWriter.AddWeighted(_currentObservation.Interval.CooksD, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.AddWeighted(_currentObservation.Pred.CooksD, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 13
-                                    CellWriter.AddWeighted(_currentObservation.Interval.Dffits, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.AddWeighted(_currentObservation.Pred.Dffits, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 14
-                                    CellWriter.AddWeighted(_currentObservation.Interval.CovRatio, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.AddWeighted(_currentObservation.Pred.CovRatio, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 15
                                     If _regressionModel.Rob.Active <> 0 Then
                                         CellWriter.AddWeighted(_currentObservation.RobustWeight, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
@@ -184,7 +184,7 @@ Namespace Reporting
                                     ' Subtracting NoInt keeps the first value in column FCol.
                                     For _columnIndex = _regressionModel.Mdl.NoInt To _regressionModel.NAX
                                         _labelOffset = _regressionModel.i(_columnIndex)
-                                        CellWriter.AddWeighted(_currentObservation.Interval.DfBetas(_labelOffset), _responseCount, _regressionModel.S.SV(_termIndex).FCol + _columnIndex - _regressionModel.Mdl.NoInt)
+                                        CellWriter.AddWeighted(_currentObservation.Pred.DfBetas(_labelOffset), _responseCount, _regressionModel.S.SV(_termIndex).FCol + _columnIndex - _regressionModel.Mdl.NoInt)
                                     Next
                                 Case 19
                                     For _columnIndex = 1 To _regressionModel.NAX

@@ -90,9 +90,9 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
         LinePlotParams.XMax = -1.7E+308
         LinePlotParams.XMin = 1.7E+308
         For _pointIndex = 1 To EndRow
-            ' Rows with a negative SubjectFlag, or a prediction at or below -1.7E+308, are left
+            ' Rows with a negative CensorStatus, or a prediction at or below -1.7E+308, are left
             ' out.
-            If Entries(_pointIndex).SubjectFlag >= 0 And Predictions(_pointIndex) > -1.7E+308 Then
+            If Entries(_pointIndex).CensorStatus >= 0 And Predictions(_pointIndex) > -1.7E+308 Then
 
                 SeriesIndex = SeriesIndex + 1
 
@@ -100,8 +100,8 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
                     .Text = _pointIndex.ToString
                     .W = 1
                     .F = Entries(_pointIndex).Freq
-                    ' SubjectFlag 0 maps to group 1.
-                    .Group = Entries(_pointIndex).SubjectFlag + 1
+                    ' CensorStatus 0 maps to group 1.
+                    .Group = Entries(_pointIndex).CensorStatus + 1
                     .X = Matrix(SampleSize + 1, _pointIndex)
                     If .X < LinePlotParams.XMin Then LinePlotParams.XMin = .X
                     If .X > LinePlotParams.XMax Then LinePlotParams.XMax = .X
@@ -235,12 +235,12 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
             LinePlotParams.XMax = -1.7E+308
             LinePlotParams.XMin = 1.7E+308
             For _pointIndex = 1 To EndRow
-                If Entries(_pointIndex).SubjectFlag >= 0 And Predictions(_pointIndex) > -1.7E+308 Then
+                If Entries(_pointIndex).CensorStatus >= 0 And Predictions(_pointIndex) > -1.7E+308 Then
                     SeriesIndex = SeriesIndex + 1
                     e(SeriesIndex).Text = _pointIndex.ToString
                     e(SeriesIndex).W = 1
                     e(SeriesIndex).F = Entries(_pointIndex).Freq
-                    e(SeriesIndex).Group = Entries(_pointIndex).SubjectFlag + 1
+                    e(SeriesIndex).Group = Entries(_pointIndex).CensorStatus + 1
                     e(SeriesIndex).X = Matrix(SampleSize + 1, _pointIndex)
                     If e(SeriesIndex).X < LinePlotParams.XMin Then LinePlotParams.XMin = e(SeriesIndex).X
                     If e(SeriesIndex).X > LinePlotParams.XMax Then LinePlotParams.XMax = e(SeriesIndex).X
