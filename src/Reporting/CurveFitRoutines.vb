@@ -60,27 +60,11 @@ Module CurveFitRoutines
         Return value
     End Function
 
-    Function Transform(ByVal code As Integer, ByVal value As Double) As Double
-        Return Untransform(code, value)
-    End Function
-
-    Function ComputeTransform(ByVal code As Integer, ByVal value As Double) As Double
-        Return Untransform(code, value)
-    End Function
-
     Function InverseTransform(ByVal code As Integer, ByVal value As Double) As Double
         Return Untransform(code, value)
     End Function
 
-    Function UntransformValue(ByVal code As Integer, ByVal value As Double, ByVal sigma2 As Double, ByVal logSigma2 As Double) As Double
-        Return BiasCorrect(code, value, sigma2, logSigma2)
-    End Function
-
     Function CorrectBias(ByVal code As Integer, ByVal value As Double, ByVal sigma2 As Double, ByVal logSigma2 As Double) As Double
-        Return BiasCorrect(code, value, sigma2, logSigma2)
-    End Function
-
-    Function Specific_Test(ByVal code As Integer, ByVal value As Double, ByVal sigma2 As Double, ByVal logSigma2 As Double) As Double
         Return BiasCorrect(code, value, sigma2, logSigma2)
     End Function
 
@@ -92,10 +76,6 @@ Module CurveFitRoutines
     Function PackedIndex(ByVal i As Integer, ByVal j As Integer) As Integer
         If i < j Then Return j * (j - 1) \ 2 + i
         Return i * (i - 1) \ 2 + j
-    End Function
-
-    Function transfersat(ByVal i As Integer, ByVal j As Integer) As Integer
-        Return PackedIndex(i, j)
     End Function
 
     Function arr2subLM(ByVal i As Integer, ByVal j As Integer) As Integer
@@ -184,28 +164,12 @@ Module CurveFitRoutines
         CholeskySolve(n, packedSize, tolerance, status, a, b)
     End Sub
 
-    Sub ModSwp(ByVal n As Integer, ByRef singular As Integer, ByVal work() As Double, ByVal status() As Integer, ByRef a() As Double)
+    Sub CholeskyDecomposeWithWork(ByVal n As Integer, ByRef singular As Integer, ByVal work() As Double, ByVal status() As Integer, ByRef a() As Double)
         CholeskyDecompose(n, singular, 0, status, a)
     End Sub
 
-    Sub ModGVN(ByVal n As Integer, ByVal packedSize As Integer, ByVal work() As Double, ByVal status() As Integer, ByVal a() As Double, ByRef b() As Double)
+    Sub CholeskySolveWithWork(ByVal n As Integer, ByVal packedSize As Integer, ByVal work() As Double, ByVal status() As Integer, ByVal a() As Double, ByRef b() As Double)
         CholeskySolve(n, packedSize, 0, status, a, b)
-    End Sub
-
-    Sub SolveSymToX(ByVal n As Integer, ByRef singular As Integer, ByVal work() As Double, ByVal status() As Integer, ByRef a() As Double)
-        CholeskyDecompose(n, singular, 0, status, a)
-    End Sub
-
-    Sub RMArray(ByVal n As Integer, ByVal packedSize As Integer, ByVal work() As Double, ByVal status() As Integer, ByVal a() As Double, ByRef b() As Double)
-        CholeskySolve(n, packedSize, 0, status, a, b)
-    End Sub
-
-    Sub ObInvert(ByVal n As Integer, ByRef singular As Integer, ByVal tolerance As Double, ByVal status() As Double, ByRef a() As Double)
-        CholeskyDecompose(n, singular, tolerance, status, a)
-    End Sub
-
-    Sub ObMPY(ByVal n As Integer, ByVal packedSize As Integer, ByVal tolerance As Double, ByVal status() As Double, ByVal a() As Double, ByRef b() As Double)
-        CholeskySolve(n, packedSize, tolerance, status, a, b)
     End Sub
 
     Sub FactorMatrix(ByVal n As Integer, ByRef singular As Integer, ByVal tolerance As Double, ByVal status() As Double, ByRef a() As Double)

@@ -143,9 +143,9 @@ Partial Friend NotInheritable Class CurveFitter
                 CoordX = CurveFitRoutines.TransformValue(FitSettings.FPT.YTransNo, CoordX)
                 DataMean = CurveFitRoutines.TransformValue(FitSettings.FPT.YTransNo, DataMean)
                 If FitMode <> 0 Then
-                    AmpBuffer = CurveFitRoutines.UntransformValue(FitSettings.FPT.YTransNo, AmpBuffer, FitSettings.FPT.Sgm2, FitSettings.FPT.LogSgm2)
-                    CoordX = CurveFitRoutines.UntransformValue(FitSettings.FPT.YTransNo, CoordX, FitSettings.FPT.Sgm2, FitSettings.FPT.LogSgm2)
-                    DataMean = CurveFitRoutines.UntransformValue(FitSettings.FPT.YTransNo, DataMean, FitSettings.FPT.Sgm2, FitSettings.FPT.LogSgm2)
+                    AmpBuffer = CurveFitRoutines.BiasCorrect(FitSettings.FPT.YTransNo, AmpBuffer, FitSettings.FPT.Sgm2, FitSettings.FPT.LogSgm2)
+                    CoordX = CurveFitRoutines.BiasCorrect(FitSettings.FPT.YTransNo, CoordX, FitSettings.FPT.Sgm2, FitSettings.FPT.LogSgm2)
+                    DataMean = CurveFitRoutines.BiasCorrect(FitSettings.FPT.YTransNo, DataMean, FitSettings.FPT.Sgm2, FitSettings.FPT.LogSgm2)
                 End If
                 ' A transform can reverse order, so the swap keeps DataMean as the upper limit and
                 ' CoordX as the lower.

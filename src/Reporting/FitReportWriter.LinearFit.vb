@@ -101,7 +101,7 @@ Partial Friend NotInheritable Class FitReportWriter
                         Delta = (Count - 1) * Increment
 
                         For j1 = j2 To d.numXys
-                            sscpPointer = CurveFitRoutines.transfersat(j1, j2)
+                            sscpPointer = CurveFitRoutines.PackedIndex(j1, j2)
                             d.SSCP(sscpPointer) = d.SSCP(sscpPointer) + Delta * (Value1(j1) - d.Jacobian(j1))
                         Next j1
                     Else
@@ -132,14 +132,14 @@ Partial Friend NotInheritable Class FitReportWriter
         ' A diagonal below Azero means a column with almost no variance. This includes the Y
         ' column, so a constant Y also reports this error.
         For i = 1 To d.numXys
-            If d.SSCP(CurveFitRoutines.transfersat(i, i)) < d.FPT.Azero Then
+            If d.SSCP(CurveFitRoutines.PackedIndex(i, i)) < d.FPT.Azero Then
                 d.FormError = "Predictor " & CStr(i) & " in regression output is " & "redancdant with another variable or constant"
                 Exit Sub
             End If
         Next i
 
 
-        Dim NT As Integer = CurveFitRoutines.transfersat(d.numXys, d.numXys)
+        Dim NT As Integer = CurveFitRoutines.PackedIndex(d.numXys, d.numXys)
 
         ' The elimination works on a copy, so SSCP stays unchanged until it is released.
         For j = 0 To NT
@@ -155,21 +155,21 @@ Partial Friend NotInheritable Class FitReportWriter
 
             m = k - 1
             For j1 = 1 To m
-                sscpPointer = CurveFitRoutines.transfersat(j1, j1)
+                sscpPointer = CurveFitRoutines.PackedIndex(j1, j1)
                 ' A pivot at or below Azero is zeroed and its weight is zero, which drops that
                 ' term instead of dividing by it.
                 If d.FPT.Gradient(sscpPointer) <= d.FPT.Azero Then
                     d.FPT.Gradient(sscpPointer) = 0
                     Weight = 0
                 Else
-                    j2 = CurveFitRoutines.transfersat(k, j1)
+                    j2 = CurveFitRoutines.PackedIndex(k, j1)
 
                     Weight = d.FPT.Gradient(j2) / d.FPT.Gradient(sscpPointer)
                 End If
                 For i = k To d.numXys
-                    j = CurveFitRoutines.transfersat(i, k)
+                    j = CurveFitRoutines.PackedIndex(i, k)
 
-                    j2 = CurveFitRoutines.transfersat(i, j1)
+                    j2 = CurveFitRoutines.PackedIndex(i, j1)
                     d.FPT.Gradient(j) = d.FPT.Gradient(j) - d.FPT.Gradient(j2) * Weight
                 Next i
             Next j1
@@ -178,18 +178,18 @@ Partial Friend NotInheritable Class FitReportWriter
         ' Back substitution runs from the last predictor down, because each Beta(i) needs every
         ' Beta(j) with j > i. The Y column supplies the right-hand side.
         For i = d.NumXs To 1 Step -1
-            ss1 = CurveFitRoutines.transfersat(i, i)
+            ss1 = CurveFitRoutines.PackedIndex(i, i)
             d.FPT.Beta(i) = 0
 
 
             If d.FPT.Gradient(ss1) <= d.FPT.Azero Then
                 d.FPT.Gradient(ss1) = 0
             Else
-                d.FPT.Beta(i) = d.FPT.Gradient(CurveFitRoutines.transfersat(d.numXys, i)) / d.FPT.Gradient(ss1)
+                d.FPT.Beta(i) = d.FPT.Gradient(CurveFitRoutines.PackedIndex(d.numXys, i)) / d.FPT.Gradient(ss1)
                 If i <> d.NumXs Then
                     k = i + 1
                     For j = k To d.NumXs
-                        d.FPT.Beta(i) = d.FPT.Beta(i) - d.FPT.Beta(j) * d.FPT.Gradient(CurveFitRoutines.transfersat(j, i)) / d.FPT.Gradient(ss1)
+                        d.FPT.Beta(i) = d.FPT.Beta(i) - d.FPT.Beta(j) * d.FPT.Gradient(CurveFitRoutines.PackedIndex(j, i)) / d.FPT.Gradient(ss1)
                     Next j
                 End If
             End If

@@ -137,7 +137,7 @@ Partial Friend NotInheritable Class FitReportWriter
 					End If
 				Next
 				Iterat.FPT.CantCompute = 0
-				CurveFitRoutines.SolveSymToX(Iterat.FPT.NumParms, Iterat.FPT.CantCompute, Iterat.S, Iterat.FPT.FixedBound, Iterat.SSCP)
+				CurveFitRoutines.CholeskyDecomposeWithWork(Iterat.FPT.NumParms, Iterat.FPT.CantCompute, Iterat.S, Iterat.FPT.FixedBound, Iterat.SSCP)
 				If Iterat.FPT.CantCompute <> 0 Then
 					If Iterat.ShowIters = 1 Then
 						AddIterationLine(Iterat)
@@ -145,7 +145,7 @@ Partial Friend NotInheritable Class FitReportWriter
 						Iterat.Iter(Iterat.NumIterLines).Category = StringTable.GetString(1241511)
 					End If
 				Else
-					CurveFitRoutines.RMArray(Iterat.FPT.NumParms, Iterat.FPT.NM, Iterat.S, Iterat.FPT.FixedBound, Iterat.SSCP, Iterat.T0)
+					CurveFitRoutines.CholeskySolveWithWork(Iterat.FPT.NumParms, Iterat.FPT.NM, Iterat.S, Iterat.FPT.FixedBound, Iterat.SSCP, Iterat.T0)
 					dum = 0.0#
 					For i = 1 To Iterat.FPT.NumParms
 						' Only free parameters (FixedBound = 1) move; masked and at-bound ones get

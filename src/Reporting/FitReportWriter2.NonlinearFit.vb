@@ -168,7 +168,7 @@ Var01:
                     'copy the .Jacobian, since it'll be modified before
                     'the inversion and solution step
                     For i = 1 To .FPT.NM
-                        ' SSCP is overwritten by ModSwp. Keeping the undamped matrix in Jacobian
+                        ' SSCP is overwritten by CholeskyDecomposeWithWork. Keeping the undamped matrix in Jacobian
                         ' lets each lambda retry start from it.
                         .Jacobian(i) = .SSCP(i)
                     Next
@@ -220,7 +220,7 @@ Var01:
                             ' Jacobian, so raising lambda never compounds. The NashPhi*lambda term
                             ' keeps a zero diagonal positive.
                             .SSCP(K) = (.Jacobian(K) * (1.0# + .Lambda)) + (.NashPhi * .Lambda)
-                            ' T0 starts as minus the gradient, and ModGVN replaces it with the
+                            ' T0 starts as minus the gradient, and CholeskySolveWithWork replaces it with the
                             ' solved direction.
                             .T0(j) = -.FPT.Gradient(j)
 
@@ -239,7 +239,7 @@ Var01:
 
                         'invert by a modified gauss method
                         'solution and inverse matrix is stored back in .SSCP()
-                        CurveFitRoutines.ModSwp(.FPT.NumParms, .FPT.CantCompute, .S, .FPT.FixedBound, .SSCP)
+                        CurveFitRoutines.CholeskyDecomposeWithWork(.FPT.NumParms, .FPT.CantCompute, .S, .FPT.FixedBound, .SSCP)
 
                         'Check for nonzero
                         If .FPT.CantCompute Then
@@ -256,7 +256,7 @@ Var01:
 
                             'solve the simultaneous equations
                             'solution is written into .T0()
-                            Call CurveFitRoutines.ModGVN(.FPT.NumParms, .FPT.NM, .S, .FPT.FixedBound, .SSCP, .T0)
+                            Call CurveFitRoutines.CholeskySolveWithWork(.FPT.NumParms, .FPT.NM, .S, .FPT.FixedBound, .SSCP, .T0)
 
                             'compute product of the gradient
                             '.FPT.Gradient and the

@@ -441,14 +441,14 @@ Partial Friend NotInheritable Class FitReportWriter2
       ' ResidVal and ResidTran are observed minus fitted on the transformed scale.
       FitType1.ResidVal = FitType1.YTran(FitType1.Row) - FitType1.YYHat
       FitType1.ResidTran(FitType1.Row) = FitType1.ResidVal
-      Va = CurveFitRoutines.ComputeTransform(FitType1.FPT.YTransNo, FitType1.YYHat)
+      Va = CurveFitRoutines.Untransform(FitType1.FPT.YTransNo, FitType1.YYHat)
       FitType1.ResidRaw(FitType1.Row) = -1.7E+308
       If Va <> -1.7E+308 Then
         FitType1.ResidRaw(FitType1.Row) = Va
-        ' ResidRaw ends up as ComputeTransform(YYHat) minus ComputeTransform(YTran), i.e. fitted
+        ' ResidRaw ends up as Untransform(YYHat) minus Untransform(YTran), i.e. fitted
         ' minus observed on that scale. If either transform returns the missing marker, the raw
         ' residual stays missing.
-        Dim Vb As Double = CurveFitRoutines.ComputeTransform(FitType1.FPT.YTransNo, FitType1.YTran(FitType1.Row))
+        Dim Vb As Double = CurveFitRoutines.Untransform(FitType1.FPT.YTransNo, FitType1.YTran(FitType1.Row))
         If Vb <> -1.7E+308 Then
           FitType1.ResidRaw(FitType1.Row) = FitType1.ResidRaw(FitType1.Row) - Vb
         Else

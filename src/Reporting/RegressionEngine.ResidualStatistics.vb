@@ -13,7 +13,7 @@ Partial Friend NotInheritable Class RegressionEngine
         Values(5) = Responses(ObsIndex)
         'Compute Each Expression
         ComputeRatio()
-        Kappa = CurveFitRoutines.Transform(PlotParms.YTransNo, Psi)
+        Kappa = CurveFitRoutines.Untransform(PlotParms.YTransNo, Psi)
 
         If Responses(ObsIndex) = -1.7E+308 Or Kappa = -1.7E+308 Then
             YValues(ObsIndex) = -1.7E+308
@@ -121,13 +121,13 @@ Partial Friend NotInheritable Class RegressionEngine
             Bias = Psi + ScaleFactor
             Limit = Psi - ScaleFactor
 
-            Kappa = CurveFitRoutines.Transform(PlotParms.YTransNo, Psi)
-            Limit = CurveFitRoutines.Transform(PlotParms.YTransNo, Limit)
-            Bias = CurveFitRoutines.Transform(PlotParms.YTransNo, Bias)
+            Kappa = CurveFitRoutines.Untransform(PlotParms.YTransNo, Psi)
+            Limit = CurveFitRoutines.Untransform(PlotParms.YTransNo, Limit)
+            Bias = CurveFitRoutines.Untransform(PlotParms.YTransNo, Bias)
             If RowCount <> 0 Then
-                Kappa = CurveFitRoutines.Specific_Test(PlotParms.YTransNo, Kappa, PlotParms.Sgm2, PlotParms.LogSgm2)
-                Limit = CurveFitRoutines.Specific_Test(PlotParms.YTransNo, Limit, PlotParms.Sgm2, PlotParms.LogSgm2)
-                Bias = CurveFitRoutines.Specific_Test(PlotParms.YTransNo, Bias, PlotParms.Sgm2, PlotParms.LogSgm2)
+                Kappa = CurveFitRoutines.BiasCorrect(PlotParms.YTransNo, Kappa, PlotParms.Sgm2, PlotParms.LogSgm2)
+                Limit = CurveFitRoutines.BiasCorrect(PlotParms.YTransNo, Limit, PlotParms.Sgm2, PlotParms.LogSgm2)
+                Bias = CurveFitRoutines.BiasCorrect(PlotParms.YTransNo, Bias, PlotParms.Sgm2, PlotParms.LogSgm2)
             End If
             ' A decreasing transform reverses the limits, so swap to keep Bias as the upper limit
             ' and Limit as the lower.

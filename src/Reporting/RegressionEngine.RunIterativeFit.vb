@@ -165,7 +165,7 @@ NLIN40:
             '          Invert A.
             '************************************
             '
-            CurveFitRoutines.ObInvert(PlotParms.NumParms, PlotParms.CantCompute, Tolerance, ParmStatus, InformationMatrix)
+            CurveFitRoutines.CholeskyDecompose(PlotParms.NumParms, PlotParms.CantCompute, Tolerance, ParmStatus, InformationMatrix)
             ProgressReporter.DoEvents()
             '
             If PlotParms.CantCompute <> 0 Then 'Can't invert
@@ -179,7 +179,7 @@ NLIN40:
                 '          by -G.
                 '************************************
                 '
-                CurveFitRoutines.ObMPY(PlotParms.NumParms, PlotParms.NM, Tolerance, ParmStatus, InformationMatrix, Direction)
+                CurveFitRoutines.CholeskySolve(PlotParms.NumParms, PlotParms.NM, Tolerance, ParmStatus, InformationMatrix, Direction)
                 ProgressReporter.DoEvents()
                 SumDirection = 0
                 For ParmIndex = 1 To PlotParms.NumParms
