@@ -111,7 +111,7 @@ Namespace Reporting
                     ElseIf .ErrorSpec = 0 Then
                         RegressionSolver.FitSubModel(_options, SubModel, _panel)
                         SubModel.Mdl = CType(.Mdl.Clone(), CategoryModels.MdlModelType)
-                        RegressionSolver.ComputeSubModelStatistics(_options, SubModel)
+                        RegressionSolver.CountSubModelCoefficients(_options, SubModel)
                         RegressionEngine2.SweepAndSolve(_options)
                         RegressionEngine2.ComputeFitStatistics(_options, _panel)
                     End If

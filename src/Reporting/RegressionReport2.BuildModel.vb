@@ -227,7 +227,7 @@ Partial Friend NotInheritable Class RegressionReport2
                 Call ModelUtilities2.BuildContrastMatrices(.NumNXVars, .NumCXVars, .Mdl)
                 .FormError = .Mdl.FormError
                 If Len(.FormError) > 0 Then GoTo L2
-                Call RegressionSolver.ScaleData(_analysis, _panelForm)
+                Call RegressionSolver.DropRedundantTerms(_analysis, _panelForm)
                 If Len(.FormError) > 0 Then GoTo L2
                 Call RowPredictor.FitCochraneOrcutt(_analysis, _panelForm)
                 If Len(.FormError) > 0 Then GoTo L2
@@ -244,7 +244,7 @@ Partial Friend NotInheritable Class RegressionReport2
                         ' The submodel receives the full model after BuildSubModel and before it
                         ' is estimated.
                         _subModel.Mdl = .Mdl.Clone
-                        Call RegressionSolver.EstimateSubModel(_analysis, _subModel)
+                        Call RegressionSolver.CountSubModelCoefficients(_analysis, _subModel)
                         Call RegressionEngine2.SweepAndSolve(_analysis)
                         Call RegressionEngine2.ComputeFitStatistics(_analysis, _panelForm)
                         If .CO.Rho <> 1 Then

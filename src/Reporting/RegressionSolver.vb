@@ -42,26 +42,6 @@ Module RegressionSolver
         Return LabelWidth(longest, skipChars)
     End Function
 
-    Function SkipRows(ByVal count As Integer, ByVal noInt As Integer, ByRef index() As Integer, ByRef labels() As String, ByVal skipChars As Integer) As Integer
-        Return GetDimension(count, noInt, index, labels, skipChars)
-    End Function
-
-    Function GetColumnOffset(ByVal count As Integer, ByVal noInt As Integer, ByRef index() As Integer, ByRef labels() As String, ByVal skipChars As Integer) As Integer
-        Return GetDimension(count, noInt, index, labels, skipChars)
-    End Function
-
-    Function NumericScale(ByVal count As Integer, ByVal noInt As Integer, ByRef index() As Integer, ByRef labels() As String, ByVal skipChars As Integer) As Integer
-        Return GetDimension(count, noInt, index, labels, skipChars)
-    End Function
-
-    Function GetBaseOffset(ByVal count As Integer, ByVal noInt As Integer, ByRef index() As Integer, ByRef labels() As String, ByVal skipChars As Integer) As Integer
-        Return GetDimension(count, noInt, index, labels, skipChars)
-    End Function
-
-    Function NewFormatVersion(ByVal count As Integer, ByVal noInt As Integer, ByRef index() As Integer, ByRef labels() As String, ByVal skipChars As Integer) As Integer
-        Return GetDimension(count, noInt, index, labels, skipChars)
-    End Function
-
     Sub SetCategoryLevels(ByVal first As Integer, ByVal numNumeric As Integer, ByVal numCategorical As Integer, ByVal position As Integer, ByRef coding As CategoryModels.MLCatType, ByRef model As CategoryModels.MdlModelType)
         ModelBuilder2.SetCategoryCoding(first, numNumeric, numCategorical, position, coding, model)
     End Sub
@@ -287,10 +267,6 @@ Module RegressionSolver
         SetLayout(mr, keep.Count)
     End Sub
 
-    Sub ScaleData(ByRef mr As BootSettings.MRType, ByRef panel As FENBEFEN.PanelFrm)
-        DropRedundantTerms(mr, panel)
-    End Sub
-
     ''' <summary>
     ''' For the test of each term (Terms(t).R2): the fit without the term's columns, as the share
     ''' of the total sum of squares SST it leaves to the model.
@@ -316,12 +292,8 @@ Module RegressionSolver
     End Sub
 
     ''' <summary>The submodel's count of coefficients: the columns in the fit and the intercept.</summary>
-    Sub ComputeSubModelStatistics(ByRef mr As BootSettings.MRType, ByRef subModel As CategoryModels.MRSubMDLType)
+    Sub CountSubModelCoefficients(ByRef mr As BootSettings.MRType, ByRef subModel As CategoryModels.MRSubMDLType)
         subModel.NumActiveXs = mr.NAX + mr.Mdl.Intercept
-    End Sub
-
-    Sub EstimateSubModel(ByRef mr As BootSettings.MRType, ByRef subModel As CategoryModels.MRSubMDLType)
-        ComputeSubModelStatistics(mr, subModel)
     End Sub
 
 
@@ -697,26 +669,6 @@ Module RegressionSolver
     Sub ComputeCollinearityEigen(ByRef mr As BootSettings.MRType)
         Eigen(mr, mr.Mat.Corr, mr.NAX, mr.Mat.CorrEv, mr.Mat.CorrEvC)
         Eigen(mr, mr.Mat.Axx, mr.NAX1, mr.Mat.AxxEv, mr.Mat.AxxEvC)
-    End Sub
-
-    Sub PrepareMatrices(ByRef mr As BootSettings.MRType)
-        ComputeCollinearityEigen(mr)
-    End Sub
-
-    Sub PrepareCorrelations(ByRef mr As BootSettings.MRType)
-        ComputeCollinearityEigen(mr)
-    End Sub
-
-    Sub PrepareResidualPlots(ByRef mr As BootSettings.MRType)
-        ComputeCollinearityEigen(mr)
-    End Sub
-
-    Sub AdjustVariables(ByRef mr As BootSettings.MRType)
-        ComputeCollinearityEigen(mr)
-    End Sub
-
-    Sub ComputeSectionMeasures(ByRef mr As BootSettings.MRType)
-        ComputeCollinearityEigen(mr)
     End Sub
 
 End Module

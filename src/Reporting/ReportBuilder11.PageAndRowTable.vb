@@ -3,7 +3,7 @@ Partial Friend NotInheritable Class ReportBuilder11
 #Region "Report Setup"
     Private Sub BuildPage()
 
-        Offset = RegressionSolver.NumericScale(_regressionResult.NAX, _regressionResult.Mdl.NoInt, _regressionResult.i, _regressionResult.Mdl.XLab, _regressionResult.SkipChars)
+        Offset = RegressionSolver.GetDimension(_regressionResult.NAX, _regressionResult.Mdl.NoInt, _regressionResult.i, _regressionResult.Mdl.XLab, _regressionResult.SkipChars)
 
         If _regressionResult.Rob.Active = 0 Then
             _header.Ptt.Title = StringTable.GetString(862299)
@@ -70,7 +70,7 @@ Partial Friend NotInheritable Class ReportBuilder11
         ' Correlations are prepared once for all four tables below, and only when at least one of
         ' them is ticked.
         If _gridCells(226).ParagraphValues(0) <> 0 Or _gridCells(227).ParagraphValues(0) <> 0 Or _gridCells(228).ParagraphValues(0) <> 0 Or _gridCells(229).ParagraphValues(0) <> 0 Then
-            RegressionSolver.PrepareCorrelations(_regressionResult)
+            RegressionSolver.ComputeCollinearityEigen(_regressionResult)
         End If
 
         ' _analysisMode must be assigned before each call, because the same two builders serve

@@ -3,7 +3,7 @@ Partial Friend NotInheritable Class ReportBuilder14
     Private Sub RefreshPageContent()
         ' Computed before any section is printed, so every writer below sees the offset for the
         ' current model.
-        _offset = RegressionSolver.NewFormatVersion(_model.NAX, _model.Mdl.NoInt, _model.i, _model.Mdl.XLab, _model.SkipChars)
+        _offset = RegressionSolver.GetDimension(_model.NAX, _model.Mdl.NoInt, _model.i, _model.Mdl.XLab, _model.SkipChars)
         ' Print header information 
         If _model.Rob.Active = 0 Then
             _document.Ptt.Title = StringTable.GetString(862299)
@@ -85,7 +85,7 @@ Partial Friend NotInheritable Class ReportBuilder14
         If _annotationItems(226).Flags(0) <> 0 Or
             _annotationItems(227).Flags(0) <> 0 Or
             _annotationItems(228).Flags(0) <> 0 Or
-            _annotationItems(229).Flags(0) <> 0 Then RegressionSolver.PrepareResidualPlots(_model)
+            _annotationItems(229).Flags(0) <> 0 Then RegressionSolver.ComputeCollinearityEigen(_model)
 
         If _annotationItems(226).Flags(0) <> 0 Then
             ' ReportKind selects variant 1 or 2 of the shared builders and must be set before each

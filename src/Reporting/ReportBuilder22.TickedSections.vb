@@ -9,7 +9,7 @@ Partial Friend NotInheritable Class ReportBuilder22
 
     Private Sub FillTicketFields()
         _document.Ptt.Title = StringTable.GetString(1246230)
-        ColumnOffset = RegressionSolver.GetColumnOffset(Results.NAX, Results.Mdl.NoInt, Results.i, Results.Mdl.XLab, Results.SkipChars)
+        ColumnOffset = RegressionSolver.GetDimension(Results.NAX, Results.Mdl.NoInt, Results.i, Results.Mdl.XLab, Results.SkipChars)
         _document.Ptt.Line1a = StringTable.GetString(812119)
         _document.Ptt.Line1b = Results.Mdl.VLab(Results.YPos)
 
@@ -62,7 +62,7 @@ Partial Friend NotInheritable Class ReportBuilder22
         If _controlItems(225).ParagraphValues(0) <> 0 Then BuildSummaryReport()
         ' The measures are computed once, and only if at least one of the four sections that need
         ' them is ticked.
-        If (_controlItems(226).ParagraphValues(0) <> 0 Or _controlItems(227).ParagraphValues(0) <> 0 Or _controlItems(228).ParagraphValues(0) <> 0 Or _controlItems(229).ParagraphValues(0) <> 0) Then RegressionSolver.ComputeSectionMeasures(Results)
+        If (_controlItems(226).ParagraphValues(0) <> 0 Or _controlItems(227).ParagraphValues(0) <> 0 Or _controlItems(228).ParagraphValues(0) <> 0 Or _controlItems(229).ParagraphValues(0) <> 0) Then RegressionSolver.ComputeCollinearityEigen(Results)
         ' In a single-line If, the statements after the colon also run only when the item is
         ' ticked. The mode is set right before each call that reads it.
         If _controlItems(226).ParagraphValues(0) <> 0 Then ReportMode = 1 : WriteEvidenceTable()

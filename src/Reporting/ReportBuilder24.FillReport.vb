@@ -5,7 +5,7 @@ Partial Friend NotInheritable Class ReportBuilder24
 	
 	Private Sub FillReport()
 		
-		ColumnOffset = RegressionSolver.SkipRows(_modelResults.NAX, _modelResults.Mdl.NoInt, _modelResults.i, _modelResults.Mdl.XLab, _modelResults.SkipChars)
+		ColumnOffset = RegressionSolver.GetDimension(_modelResults.NAX, _modelResults.Mdl.NoInt, _modelResults.i, _modelResults.Mdl.XLab, _modelResults.SkipChars)
 		
 		_header.Ptt.Title = StringTable.GetString(1310351)
 		_header.Ptt.Line1a = StringTable.GetString(812119)
@@ -61,7 +61,7 @@ Partial Friend NotInheritable Class ReportBuilder24
 		If _annotationItems(225).ParagraphValues(0) <> 0 Then BuildSections()
 		' Runs once, before any of the four sections below, and only if at least one of them is
 		' requested.
-		If _annotationItems(226).ParagraphValues(0) <> 0 Or _annotationItems(227).ParagraphValues(0) <> 0 Or _annotationItems(228).ParagraphValues(0) <> 0 Or _annotationItems(229).ParagraphValues(0) <> 0 Then RegressionSolver.AdjustVariables(_modelResults)
+		If _annotationItems(226).ParagraphValues(0) <> 0 Or _annotationItems(227).ParagraphValues(0) <> 0 Or _annotationItems(228).ParagraphValues(0) <> 0 Or _annotationItems(229).ParagraphValues(0) <> 0 Then RegressionSolver.ComputeCollinearityEigen(_modelResults)
 		
 		' _reportMode is set just before each call, so each call reads its own value (1 or 2).
 		If _annotationItems(226).ParagraphValues(0) <> 0 Then _reportMode = 1 : FillMatrixPage()

@@ -173,7 +173,7 @@ Namespace Reporting
                         ElseIf .ErrorSpec = 0 Then
                             RegressionSolver.FitSubModel(_model, _subModel, _panelForm)
                             _subModel.Mdl = CType(.Mdl.Clone(), CategoryModels.MdlModelType)
-                            RegressionSolver.ComputeSubModelStatistics(_model, _subModel)
+                            RegressionSolver.CountSubModelCoefficients(_model, _subModel)
                             RegressionEngine2.SweepAndSolve(_model)
                             RegressionEngine2.ComputeFitStatistics(_model, _panelForm)
                         End If

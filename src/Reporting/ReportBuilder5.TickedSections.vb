@@ -4,7 +4,7 @@ Partial Friend NotInheritable Class ReportBuilder5
 #Region " PopulatePanelText "
     Private Sub PopulatePanelText()
 
-        _baseOffset = RegressionSolver.GetBaseOffset(_model.Nax, _model.Mdl.NoInt, _model.i, _model.Mdl.XLab, _model.SkipChars)
+        _baseOffset = RegressionSolver.GetDimension(_model.Nax, _model.Mdl.NoInt, _model.i, _model.Mdl.XLab, _model.SkipChars)
 
         If _model.Rob.Active = 0 Then
             _header.Ptt.Title = StringTable.GetString(1166267)
@@ -72,7 +72,7 @@ Partial Friend NotInheritable Class ReportBuilder5
         ' Matrices are prepared once, and only when at least one of the four matrix outputs is
         ' requested.
         If _dataRows(226).ParagraphValues(0) <> 0 Or _dataRows(227).ParagraphValues(0) <> 0 Or _dataRows(228).ParagraphValues(0) <> 0 Or _dataRows(229).ParagraphValues(0) <> 0 Then
-            RegressionSolver.PrepareMatrices(_model)
+            RegressionSolver.ComputeCollinearityEigen(_model)
         End If
 
         ' FillMatrixPage and WriteEigenvalueTable read _precision, so it must be set before each

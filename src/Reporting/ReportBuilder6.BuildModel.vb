@@ -372,7 +372,7 @@ Partial Friend NotInheritable Class ReportBuilder6
                         With _mrSubModel
                             .Mdl = CType(_regressionModel.Mdl.Clone(), CategoryModels.MdlModelType)
                         End With
-                        RegressionSolver.ComputeSubModelStatistics(_regressionModel, _mrSubModel)
+                        RegressionSolver.CountSubModelCoefficients(_regressionModel, _mrSubModel)
                         RegressionEngine2.SweepAndSolve(_regressionModel)
 
                         RegressionEngine2.ComputeFitStatistics(_regressionModel, _panel)
