@@ -447,7 +447,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 
 		'setup and analysis module
 		Call ReportPrinter.ResetDocument(HeightKind)
-		PrepareReport()
+		SetReportRulers()
 		Call SetReportTitles()
 		ItemCount = 1
 		Call BuildXbarChart()

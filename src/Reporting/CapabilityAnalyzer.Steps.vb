@@ -6,13 +6,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
         Return ControlChartRules.KeepsRow(row, _chartParams)
     End Function
 
-    ''' <summary>Whether the chart keeps this row by its row choices (ControlChartRules.KeepsRow).</summary>
-    Private Function IsInAutoRange(ByVal row As Integer) As Boolean
-        Return ControlChartRules.KeepsRow(row, _chartParams)
-    End Function
-
     ''' <summary>The rulers the report's tables use (slots 1 to 20), set after the document is reset.</summary>
-    Private Sub PrepareReport()
+    Private Sub SetReportRulers()
         ReportPrinter.SetStandardRulers(_rulers, 20)
     End Sub
 

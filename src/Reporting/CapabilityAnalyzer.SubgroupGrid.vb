@@ -28,7 +28,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
             _chartParams.SubgroupSize = 0
             For Seed = _chartParams.First To _chartParams.Last
                 If FilterEngine.IsRowAllowed(Seed) Then
-                    IsLocked = IsInAutoRange(Seed)
+                    IsLocked = IsRowIncluded(Seed)
                     If IsLocked = True Then
                         If IsValid = True Then
                             runCount = 1
@@ -68,7 +68,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
             Records = 1
             For Seed = _chartParams.First To _chartParams.Last
                 If FilterEngine.IsRowAllowed(Seed) Then
-                    IsLocked = IsInAutoRange(Seed)
+                    IsLocked = IsRowIncluded(Seed)
                     If IsLocked = True Then
                         runCount = runCount + 1
                         If runCount > _chartParams.SubgroupSize Then
@@ -131,7 +131,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
             For Seed = _chartParams.First To _chartParams.Last
                 If FilterEngine.IsRowAllowed(Seed) Then
                     ' first row to be calculated.
-                    IsLocked = IsInAutoRange(Seed)
+                    IsLocked = IsRowIncluded(Seed)
                     If IsLocked = True Then
                         If IsValid = True Then
                             groupCell.Row = Seed
@@ -214,7 +214,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
             For Seed = _chartParams.First To _chartParams.Last
                 If FilterEngine.IsRowAllowed(Seed) Then
                     ' first row to be calculated.
-                    IsLocked = IsInAutoRange(Seed)
+                    IsLocked = IsRowIncluded(Seed)
                     If IsLocked = True Then
                         itemIndex = itemIndex + 1
                         ' Group 1 takes its labels here at its first row. Later groups take them

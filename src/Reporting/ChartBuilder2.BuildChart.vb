@@ -473,7 +473,7 @@ Partial Friend NotInheritable Class ChartBuilder2
         ' the previous report.
         ReportPrinter.ResetDocument(HeKind)
 
-        WriteRunTitles()
+        SetReportRulers()
         FillReportTitles()
         ' Sequence tells the shared routines which pass is running: 1 for limits, 2 for the chart
         ' rows.

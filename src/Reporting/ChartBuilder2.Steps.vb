@@ -7,7 +7,7 @@ Partial Friend NotInheritable Class ChartBuilder2
     End Function
 
     ''' <summary>The rulers the report's tables use (slots 1 to 15), set after the document is reset.</summary>
-    Private Sub WriteRunTitles()
+    Private Sub SetReportRulers()
         ReportPrinter.SetStandardRulers(RulerItems, 15)
     End Sub
 

@@ -26,17 +26,17 @@ Partial Friend NotInheritable Class ControlChartCalculator2
 
         If _chartParams.ShowEwmaXbar <> 0 Then
             _chartCount = 1
-            PlotEwmaXbar_A()
+            PlotEwmaXbar()
         End If
 
         If _chartParams.ShowMA <> 0 Then
             _chartCount = 1
-            PlotXbarM_A()
+            PlotMovingAverage()
         End If
 
         If _chartParams.showCusum <> 0 Then
             _chartCount = 1
-            PlotXbar_Cusum_B()
+            PlotCusum()
         End If
 
         If _chartParams.ShowRplot <> 0 Then

@@ -497,7 +497,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
         ' The document must be reset before the header and title block are written into it.
         ReportPrinter.ResetDocument(_heightData)
 
-        BuildReportHeader()
+        SetReportRulers()
         FillTitleBlock()
         _bayCount = 1
         CalculateChartData()

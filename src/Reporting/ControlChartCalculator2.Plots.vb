@@ -87,17 +87,6 @@ Partial Friend NotInheritable Class ControlChartCalculator2
         LS.XVarDataType = _chartParams.LabelVarDataType
     End Sub
 
-    ' BuildCharts calls the same charts under these names.
-    Private Sub PlotEwmaXbar_A()
-        PlotEwmaXbar()
-    End Sub
-    Private Sub PlotXbarM_A()
-        PlotMovingAverage()
-    End Sub
-    Private Sub PlotXbar_Cusum_B()
-        PlotCusum()
-    End Sub
-
     ''' <summary>The out-of-control points of segment _currentSubgroup (ControlChartRules.WriteExceptionRows).</summary>
     Private Sub WriteSegmentSection()
         ControlChartRules.WriteExceptionRows(_currentSubgroup, _chartParams, _xbarPoints, _pointLabels, _restraintCodes(_currentSubgroup), _supportNodes(_currentSubgroup), _iterationLimit, _captions, _rulers, _rulerCount2, _sectionLists, _heightData, _panelForm)

@@ -12,7 +12,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
     End Function
 
     ''' <summary>The rulers the report's tables use (slots 1 to 15), set after the document is reset.</summary>
-    Private Sub BuildReportHeader()
+    Private Sub SetReportRulers()
         ReportPrinter.SetStandardRulers(_rulers, 15)
     End Sub
 
