@@ -27,7 +27,7 @@ Partial Public NotInheritable Class OutputFrm
                 Dim opened As Boolean = FileOpen("", False)
                 UpdateSaveState()
                 Reporting.ReportSettings.DocumentInfo.LastOpenedFile = _fileHandler.DocumentFileName
-                Reporting.CommandDispatcher.Dispatch(5014)
+                Reporting.CommandDispatcher.RecordCommand(5014)
             Case GetNewWindowMenuItem().Name
                 Dim newForm As Integer = Reporting.ReportPrinter.AddOutputForm(False)
                 Reporting.DocumentMaintenance.RefreshAll()
@@ -35,7 +35,7 @@ Partial Public NotInheritable Class OutputFrm
                 Dim newForm As Integer = Reporting.ReportPrinter.AddOutputForm(True)
             Case GetOutputToGalleryMenuItem().Name
                 SaveOutput(_currentView)
-                Reporting.CommandDispatcher.Dispatch(5013)
+                Reporting.CommandDispatcher.RecordCommand(5013)
             Case GetAutoAddToGalleryMenuItem().Name
                 ' Ignored until the form is initialized, so the check boxes are not synced against
                 ' incomplete state.
@@ -96,11 +96,11 @@ Partial Public NotInheritable Class OutputFrm
                 dgrRes = _fileHandler.FileSave(False)
                 UpdateSaveState()
                 Reporting.ReportSettings.DocumentInfo.LastSavedFile = _fileHandler.DocumentFileName
-                Reporting.CommandDispatcher.Dispatch(5015)
+                Reporting.CommandDispatcher.RecordCommand(5015)
             Else
                 dgrRes = _fileHandler.FileSaveAs()
                 Reporting.ReportSettings.DocumentInfo.LastSavedAsFile = _fileHandler.DocumentFileName
-                Reporting.CommandDispatcher.Dispatch(5010)
+                Reporting.CommandDispatcher.RecordCommand(5010)
             End If
             UpdateWindowTitle()
 
@@ -124,11 +124,11 @@ Partial Public NotInheritable Class OutputFrm
             ' skips the plain save ones.
             If _currentView = Reporting.DpiScaler.MenuState.Wide Then
                 Reporting.ReportSettings.DocumentInfo.LastSavedAsFile = _fileHandler.DocumentFileName
-                Reporting.CommandDispatcher.Dispatch(5010)
+                Reporting.CommandDispatcher.RecordCommand(5010)
                 Exit Sub
             End If
             Reporting.ReportSettings.DocumentInfo.LastSavedFile = _fileHandler.DocumentFileName
-            Reporting.CommandDispatcher.Dispatch(5015)
+            Reporting.CommandDispatcher.RecordCommand(5015)
         Catch ex As Exception
             Dim dgrResult As System.Windows.Forms.DialogResult = MessageBox.Show(ex.Message, Reporting.StringTable.GetString(327035))
         End Try
@@ -184,9 +184,9 @@ Partial Public NotInheritable Class OutputFrm
         UpdateWindowTitle()
         Reporting.DocumentMaintenance.RefreshAll()
         If _currentView = Reporting.DpiScaler.MenuState.Wide Then
-            Reporting.CommandDispatcher.Dispatch(5011)
+            Reporting.CommandDispatcher.RecordCommand(5011)
         Else
-            Reporting.CommandDispatcher.Dispatch(5016)
+            Reporting.CommandDispatcher.RecordCommand(5016)
         End If
     End Sub
 
@@ -229,9 +229,9 @@ Partial Public NotInheritable Class OutputFrm
     Public Sub Print()
         textControl1.Print(Reporting.StringTable.GetString(327058))
         If _currentView = Reporting.DpiScaler.MenuState.Wide Then
-            Reporting.CommandDispatcher.Dispatch(5012)
+            Reporting.CommandDispatcher.RecordCommand(5012)
         Else
-            Reporting.CommandDispatcher.Dispatch(5050)
+            Reporting.CommandDispatcher.RecordCommand(5050)
         End If
     End Sub
 

@@ -254,7 +254,7 @@ Partial Public NotInheritable Class OutputFrm
 
 
       'now change tooltip
-      ToolTipHelper.WriteInstruction(HintToolTip, CollapseButton, If(pExpanded, StringTable.GetString(327484), StringTable.GetString(327449)))
+      ToolTipHelper.SetToolTip(HintToolTip, CollapseButton, If(pExpanded, StringTable.GetString(327484), StringTable.GetString(327449)))
 
    End Sub
 

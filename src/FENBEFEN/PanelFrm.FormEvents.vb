@@ -52,7 +52,7 @@ Partial Public Class PanelFrm
       Text = Trim(ReportSettings.Procs(ProcIdNum).ShortName + StringTable.GetString(50054) + ReportSettings.Licensing.VersionText)
       Text = Replace(Text, StringTable.GetString(336772), StringTable.GetString(336781))
 
-      Call CommandDispatcher.LoadSavedTemplate(-ProcIdNum)
+      Call CommandDispatcher.RecordCommand(-ProcIdNum)
 
       ' This mimics a left click on the first tab button, so the normal tab-selection code runs on
       ' open.
@@ -149,7 +149,7 @@ Partial Public Class PanelFrm
    Private Sub OnFormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
       ' The default template is saved only once no other forms remain open.
       If ReportSettings.NumFormsOn = 0 Then
-         CommandDispatcher.LoadSavedTemplate(ProcIdNum + 6000)
+         CommandDispatcher.RecordCommand(ProcIdNum + 6000)
          SaveDefaultTemplate()
       End If
 

@@ -277,7 +277,7 @@ Partial Public NotInheritable Class PanelFrm
                                 ' The recall code is the procedure id plus 7000, so procedure 72
                                 ' gives 7072.
                                 Response = ProcIdNum + 7000
-                                CommandDispatcher.SaveRecallData(Response)
+                                CommandDispatcher.RecordCommand(Response)
                             End If
 
                         Else

@@ -17,20 +17,8 @@ Module CommandDispatcher
     ''' <summary>
     ''' Adds a command to the log, unless a macro is being played.
     ''' </summary>
-    Public Sub Dispatch(ByVal code As Integer)
-        If ReportSettings.MacroRunning = 0 Then _commands.Add(code)
-    End Sub
-
     Public Sub RecordCommand(ByVal code As Integer)
-        Dispatch(code)
-    End Sub
-
-    Public Sub SaveRecallData(ByVal code As Integer)
-        Dispatch(code)
-    End Sub
-
-    Public Sub LoadSavedTemplate(ByVal code As Integer)
-        Dispatch(code)
+        If ReportSettings.MacroRunning = 0 Then _commands.Add(code)
     End Sub
 
     ''' <summary>
@@ -38,7 +26,7 @@ Module CommandDispatcher
     ''' count).
     ''' </summary>
     Public Sub RecordUsage(ByVal procId As Integer)
-        Dispatch(procId)
+        RecordCommand(procId)
         Dim ids As New List(Of Integer)
         ids.Add(procId)
         For i As Integer = 1 To Math.Min(ReportSettings.RecentIds(0), UBound(ReportSettings.RecentIds))

@@ -325,7 +325,7 @@ ParseError:
       Else
         PromptSaveChanges()
       End If
-      CommandDispatcher.Dispatch(5020)
+      CommandDispatcher.RecordCommand(5020)
     Else
       ' On failure, the current enabled state is applied again unchanged.
       SetFilterEnabled(AppContext.ActiveDocument.GetGridForm().DocumentState.Active, False)

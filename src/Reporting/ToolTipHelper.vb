@@ -36,10 +36,6 @@ Module ToolTipHelper
         SetToolTip(tip, target, text)
     End Sub
 
-    Public Sub WriteInstruction(ByVal tip As ToolTip, ByVal target As Control, ByVal text As String)
-        SetToolTip(tip, target, text)
-    End Sub
-
     ''' <summary>
     ''' Drops the tooltips a window had and turns its tooltip on or off with the switch.
     ''' </summary>
