@@ -27,7 +27,7 @@ Partial Friend NotInheritable Class ReportBuilder22
             _xMaximum = RegressionData.Nax : _xTickSpacing = RegressionData.DFe
             ' Only computed when error degrees of freedom are positive; the last argument scales
             ' the F ratio by the model degrees of freedom.
-            If _xTickSpacing > 0.0 Then _markerSize = StatMath.EMTest(1.0 - RegressionData.AlphaTests, _xMaximum, _xTickSpacing) : _dispersionValue = 1.0 - StatMath.ProbEM(_markerSize, _xMaximum, _xTickSpacing, _xMaximum * RegressionData.FRatio)
+            If _xTickSpacing > 0.0 Then _markerSize = NormalDistribution.FInverse(1.0 - RegressionData.AlphaTests, _xMaximum, _xTickSpacing) : _dispersionValue = 1.0 - NormalDistribution.NoncentralFProb(_markerSize, _xMaximum, _xTickSpacing, _xMaximum * RegressionData.FRatio)
         End If
         ReportPrinter.WriteRow(ResourceStrings.GetText(584088), 0, RegressionData.Nax, BlankSpan, NumberFormatter.FormatValue(RegressionData.RSquare, RegressionData.Fmt(2)), BlankSpan, NumberFormatter.FormatValue(RegressionData.SSModel, RegressionData.Fmt(6)), BlankSpan,
                        NumberFormatter.FormatValue(RegressionData.MSModel, RegressionData.Fmt(6)), BlankSpan, NumberFormatter.FormatValue(RegressionData.FRatio, RegressionData.Fmt(12)), BlankSpan,
@@ -62,7 +62,7 @@ Partial Friend NotInheritable Class ReportBuilder22
                 ' use the -1.7E+308 sentinel, as the model row does.
                 If RegressionData.MSError > 0.0 Then
                     _axisPadding = _convergenceTolerance / RegressionData.MSError : _lineWidth = 1.0 - StatMath.ComputeRatio(_axisPadding, _xMinimum, RegressionData.DFe)
-                    If RegressionData.DFe > 0.0 Then _markerSize = StatMath.EMTest(1.0 - RegressionData.AlphaTests, _xMinimum, RegressionData.DFe) : _dispersionValue = 1.0 - StatMath.ProbEM(_markerSize, _xMinimum, RegressionData.DFe, _xMinimum * _axisPadding)
+                    If RegressionData.DFe > 0.0 Then _markerSize = NormalDistribution.FInverse(1.0 - RegressionData.AlphaTests, _xMinimum, RegressionData.DFe) : _dispersionValue = 1.0 - NormalDistribution.NoncentralFProb(_markerSize, _xMinimum, RegressionData.DFe, _xMinimum * _axisPadding)
                 Else
                     _axisPadding = -1.7E+308 : _lineWidth = -1.7E+308 : _dispersionValue = -1.7E+308
                 End If

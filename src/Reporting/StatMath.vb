@@ -2,16 +2,6 @@ Namespace Reporting
 ''' <summary>The F and t functions the regression reports call under these names.</summary>
 Module StatMath
 
-    ''' <summary>F quantile at the lower-tail probability p.</summary>
-    Function EMTest(ByVal p As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
-        Return NormalDistribution.FInverse(p, df1, df2)
-    End Function
-
-    ''' <summary>Noncentral F distribution function.</summary>
-    Function ProbEM(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double, ByVal lambda As Double) As Double
-        Return NormalDistribution.NoncentralFProb(f, df1, df2, lambda)
-    End Function
-
     ''' <summary>F distribution function.</summary>
     Function ComputeRatio(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
         Return NormalDistribution.FCdf(f, df1, df2)
