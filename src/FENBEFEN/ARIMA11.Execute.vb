@@ -185,7 +185,7 @@ Partial Public NotInheritable Class ARIMA11
         Reporting.ProgressReporter.DoEvents()
         ComputeAutocorrelation()
         Reporting.ProgressReporter.DoEvents()
-        ApplyDifferencing()
+        SetStartIndex()
         Reporting.ProgressReporter.DoEvents()
         ' Flags tested with <> 0 accept any nonzero value. CalendarFlag and ExogenousFlag above
         ' require exactly 1.

@@ -13,7 +13,7 @@ Partial Public NotInheritable Class ARIMA11
     ''' SeasonalOrder observations (as DifferenceSeries shortens DataLength), so the listing of
     ''' forecasts starts after them.
     ''' </summary>
-    Private Sub ApplyDifferencing()
+    Private Sub SetStartIndex()
         StartIndex = ObservationCount - DataLength + 1
     End Sub
 

@@ -103,7 +103,7 @@ Partial Friend NotInheritable Class ChartBuilder2
             End If
 
             If Decks <> 0 Then
-               Call PrintRangeChart()
+               Call WriteExceptionRows()
             End If
 
          End If

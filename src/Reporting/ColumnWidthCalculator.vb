@@ -69,10 +69,6 @@ Partial Module ColumnWidthCalculator
         range = block
     End Sub
 
-    Sub CopyRangeForUndo(ByVal sheet As SheetView, ByRef range As CellRange, ByVal isDataSheet As Boolean)
-        ExpandRange(sheet, range, isDataSheet)
-    End Sub
-
     ''' <summary>Width of a row header column that shows the sheet's highest row number.</summary>
     Function RowHeaderColWidth(ByVal sheet As SheetView, ByVal spread As FpSpread) As Single
         Return TextRenderer.MeasureText(CStr(Math.Max(1, sheet.RowCount)), spread.Font).Width + 10

@@ -419,7 +419,7 @@ Module ConvergenceChecker
     End Sub
 
     ''' <summary>Permutation g starts from the fit kept in section g.</summary>
-    Sub InitializeLikelihood(ByVal g As Integer, ByRef model As Analysis3.AnalysisData)
+    Sub CopySectionToPermutation(ByVal g As Integer, ByRef model As Analysis3.AnalysisData)
         model.Perm(g) = Copy(model.Sect(g))
     End Sub
 

@@ -74,7 +74,7 @@ Friend NotInheritable Class DistanceReport
                 Exit Sub
             End If
             If model.Sect(0).LikeTrouble = 0 AndAlso model.MessageFlag = 0 AndAlso model.Sect(0).Likelihood <> -1.0E+20 Then
-                ConvergenceChecker.InitializeLikelihood(0, model)
+                ConvergenceChecker.CopySectionToPermutation(0, model)
                 CellFormatter.CalculateLikelihood(0, 2, model, panel)
                 CellFormatter.EvaluateSumsOfSquares(0, model, panel)
                 model.Lt = New CategoryModels.LinTestType(0) {}

@@ -86,7 +86,7 @@ Friend NotInheritable Class LinkageRunner
         ' was raised. The report sections below are written either way.
         If SpecModel.Sect(0).LikeTrouble = 0 And SpecModel.MessageFlag = 0 Then
 
-            ConvergenceChecker.InitializeLikelihood(0, SpecModel)
+            ConvergenceChecker.CopySectionToPermutation(0, SpecModel)
 
             CellFormatter.CalculateLikelihood(0, 2, SpecModel, Panel)
 

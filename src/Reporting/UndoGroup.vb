@@ -51,7 +51,7 @@ Friend NotInheritable Class UndoGroup
         ' _done makes the save run once. An invalid range returns True without setting it, so a
         ' later call tries again.
         If _done = False Then
-            ColumnWidthCalculator.CopyRangeForUndo(AppContext.ActiveDocument.ActiveGrid().GetSheetView, _undoRange, False)
+            ColumnWidthCalculator.ExpandRange(AppContext.ActiveDocument.ActiveGrid().GetSheetView, _undoRange, False)
 
             If _undoRange Is Nothing = False Then
                 If _undoRange.IsValidRange(AppContext.ActiveDocument.ActiveGrid().GetSheetView, False) = True Then
