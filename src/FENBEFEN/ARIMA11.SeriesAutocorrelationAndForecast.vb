@@ -7,7 +7,7 @@ Partial Public NotInheritable Class ARIMA11
     Private Sub InitializeSeries()
 
         'Declare arrays
-        RawData = New Object(ReportSettings.ActiveSkin) {}
+        RawData = New Object(ReportSettings.SheetColumnCount) {}
         DataLength = 0
         Series = New Double(SampleSize) {}
         DataLength = 0

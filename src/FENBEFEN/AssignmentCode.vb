@@ -122,8 +122,8 @@ Namespace FENBEFEN
             'Set titles
             ReDim LabelTable(23)
 
-            SpecParser.ParseIndexList(1, Me.OptionTable(1).ParagraphValues(0), ReportSettings.ActiveSkin, NumVar, Vars, False, "")
-            SpecParser.ParseIndexList(0, Me.OptionTable(22).ParagraphValues(0), ReportSettings.ActiveSkin, NumEffects, EV, False, "")
+            SpecParser.ParseIndexList(1, Me.OptionTable(1).ParagraphValues(0), ReportSettings.SheetColumnCount, NumVar, Vars, False, "")
+            SpecParser.ParseIndexList(0, Me.OptionTable(22).ParagraphValues(0), ReportSettings.SheetColumnCount, NumEffects, EV, False, "")
 
             '-----------------------------------
             'Collect variable numbers

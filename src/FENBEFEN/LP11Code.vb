@@ -87,11 +87,11 @@ Namespace FENBEFEN
             Dim model As LinearProgram
             Dim maxVarNo, n, o, r As Integer
 
-            SpecParser.ParseIndexList(1, OptionTable(21).ParagraphValues(0), ReportSettings.ActiveSkin, typeVarCount, typeVars, False, "")
-            SpecParser.ParseIndexList(1, OptionTable(1).ParagraphValues(0), ReportSettings.ActiveSkin, numVars, varList, False, "")
-            SpecParser.ParseIndexList(1, OptionTable(2).ParagraphValues(0), ReportSettings.ActiveSkin, relationVarCount, relationVars, False, "")
-            SpecParser.ParseIndexList(1, OptionTable(3).ParagraphValues(0), ReportSettings.ActiveSkin, rhsVarCount, rhsVars, False, "")
-            SpecParser.ParseIndexList(0, OptionTable(22).ParagraphValues(0), ReportSettings.ActiveSkin, labelVarCount, labelVars, False, "")
+            SpecParser.ParseIndexList(1, OptionTable(21).ParagraphValues(0), ReportSettings.SheetColumnCount, typeVarCount, typeVars, False, "")
+            SpecParser.ParseIndexList(1, OptionTable(1).ParagraphValues(0), ReportSettings.SheetColumnCount, numVars, varList, False, "")
+            SpecParser.ParseIndexList(1, OptionTable(2).ParagraphValues(0), ReportSettings.SheetColumnCount, relationVarCount, relationVars, False, "")
+            SpecParser.ParseIndexList(1, OptionTable(3).ParagraphValues(0), ReportSettings.SheetColumnCount, rhsVarCount, rhsVars, False, "")
+            SpecParser.ParseIndexList(0, OptionTable(22).ParagraphValues(0), ReportSettings.SheetColumnCount, labelVarCount, labelVars, False, "")
             objectiveType = CInt(OptionTable(9).ParagraphValues(0))
             lineSpacing = CInt(OptionTable(12).ParagraphValues(0))
             ' Option 12 is inverted: 0 gives lineSpacing 2, and any other value gives 0.

@@ -108,13 +108,13 @@ Public NotInheritable Class MILPcode
 
         Dim nvarrows As Integer
         Dim i As Integer
-        SpecParser.ParseIndexList(1, OptionTable(21).ParagraphValues(0), ReportSettings.ActiveSkin, NumTypeVars, TypeVars, False, "")
-        SpecParser.ParseIndexList(0, OptionTable(1).ParagraphValues(0), ReportSettings.ActiveSkin, NumContinuous, VarNo, False, "")
-        SpecParser.ParseIndexList(0, OptionTable(4).ParagraphValues(0), ReportSettings.ActiveSkin, NumInteger, IntegerVars, False, "")
-        SpecParser.ParseIndexList(0, OptionTable(11).ParagraphValues(0), ReportSettings.ActiveSkin, NumBinary, BinaryVars, False, "")
-        SpecParser.ParseIndexList(1, OptionTable(2).ParagraphValues(0), ReportSettings.ActiveSkin, NumSignVars, SignVars, False, "")
-        SpecParser.ParseIndexList(1, OptionTable(3).ParagraphValues(0), ReportSettings.ActiveSkin, NumRhsVars, RhsVars, False, "")
-        SpecParser.ParseIndexList(0, OptionTable(22).ParagraphValues(0), ReportSettings.ActiveSkin, NumLabelVars, LabelVars, False, "")
+        SpecParser.ParseIndexList(1, OptionTable(21).ParagraphValues(0), ReportSettings.SheetColumnCount, NumTypeVars, TypeVars, False, "")
+        SpecParser.ParseIndexList(0, OptionTable(1).ParagraphValues(0), ReportSettings.SheetColumnCount, NumContinuous, VarNo, False, "")
+        SpecParser.ParseIndexList(0, OptionTable(4).ParagraphValues(0), ReportSettings.SheetColumnCount, NumInteger, IntegerVars, False, "")
+        SpecParser.ParseIndexList(0, OptionTable(11).ParagraphValues(0), ReportSettings.SheetColumnCount, NumBinary, BinaryVars, False, "")
+        SpecParser.ParseIndexList(1, OptionTable(2).ParagraphValues(0), ReportSettings.SheetColumnCount, NumSignVars, SignVars, False, "")
+        SpecParser.ParseIndexList(1, OptionTable(3).ParagraphValues(0), ReportSettings.SheetColumnCount, NumRhsVars, RhsVars, False, "")
+        SpecParser.ParseIndexList(0, OptionTable(22).ParagraphValues(0), ReportSettings.SheetColumnCount, NumLabelVars, LabelVars, False, "")
 
         ObjType = CInt(OptionTable(9).ParagraphValues(0))
         DblFlag = CInt(OptionTable(12).ParagraphValues(0))

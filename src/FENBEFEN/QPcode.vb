@@ -88,20 +88,20 @@ Public NotInheritable Class QPcode
 
         ' These lists hold worksheet column numbers. The checks below require exactly one
         ' row-type, constraint-type and bound column.
-        SpecParser.ParseIndexList(1, OptionTable(15).ParagraphValues(0), ReportSettings.ActiveSkin, NumRowTypeVars, RowTypeVarNum, False, "")
-        SpecParser.ParseIndexList(1, OptionTable(1).ParagraphValues(0), ReportSettings.ActiveSkin, iNumVmin, iVarSoln, False, "")
-        SpecParser.ParseIndexList(1, OptionTable(2).ParagraphValues(0), ReportSettings.ActiveSkin, NumTypeVars, TypeVarNum, False, "")
-        SpecParser.ParseIndexList(1, OptionTable(3).ParagraphValues(0), ReportSettings.ActiveSkin, NumBoundVars, BoundVarNum, False, "")
-        SpecParser.ParseIndexList(0, OptionTable(24).ParagraphValues(0), ReportSettings.ActiveSkin, NumLabelVars, LabelVarNum, False, "")
+        SpecParser.ParseIndexList(1, OptionTable(15).ParagraphValues(0), ReportSettings.SheetColumnCount, NumRowTypeVars, RowTypeVarNum, False, "")
+        SpecParser.ParseIndexList(1, OptionTable(1).ParagraphValues(0), ReportSettings.SheetColumnCount, iNumVmin, iVarSoln, False, "")
+        SpecParser.ParseIndexList(1, OptionTable(2).ParagraphValues(0), ReportSettings.SheetColumnCount, NumTypeVars, TypeVarNum, False, "")
+        SpecParser.ParseIndexList(1, OptionTable(3).ParagraphValues(0), ReportSettings.SheetColumnCount, NumBoundVars, BoundVarNum, False, "")
+        SpecParser.ParseIndexList(0, OptionTable(24).ParagraphValues(0), ReportSettings.SheetColumnCount, NumLabelVars, LabelVarNum, False, "")
 
         ' MType selects which option holds the quadratic column list. It also sets how the matrix
         ' is scaled for the solver and for printing.
         MType = CInt(OptionTable(9).ParagraphValues(0))
         Select Case MType
             Case 0
-                SpecParser.ParseIndexList(1, OptionTable(4).ParagraphValues(0), ReportSettings.ActiveSkin, iNumMaxM, IntVar, False, "")
+                SpecParser.ParseIndexList(1, OptionTable(4).ParagraphValues(0), ReportSettings.SheetColumnCount, iNumMaxM, IntVar, False, "")
             Case 1
-                SpecParser.ParseIndexList(1, OptionTable(11).ParagraphValues(0), ReportSettings.ActiveSkin, iNumMaxM, IntVar, False, "")
+                SpecParser.ParseIndexList(1, OptionTable(11).ParagraphValues(0), ReportSettings.SheetColumnCount, iNumMaxM, IntVar, False, "")
         End Select
 
         Setup = CInt(OptionTable(23).ParagraphValues(0))

@@ -107,10 +107,10 @@ Public NotInheritable Class TransAlgCode
         ReDim LabelTable(23)
 
         'Read variable lists
-        SpecParser.ParseIndexList(1, OptionTable(21).ParagraphValues(0), ReportSettings.ActiveSkin, NumTypeVars, TypeVarList, False, "")
-        SpecParser.ParseIndexList(1, OptionTable(1).ParagraphValues(0), ReportSettings.ActiveSkin, ConstrNum, ConstrVarList, False, "")
-        SpecParser.ParseIndexList(1, OptionTable(4).ParagraphValues(0), ReportSettings.ActiveSkin, NumTotalVars, TotalVarList, False, "")
-        SpecParser.ParseIndexList(0, OptionTable(22).ParagraphValues(0), ReportSettings.ActiveSkin, NumLabelVars, LabelVarList, False, "")
+        SpecParser.ParseIndexList(1, OptionTable(21).ParagraphValues(0), ReportSettings.SheetColumnCount, NumTypeVars, TypeVarList, False, "")
+        SpecParser.ParseIndexList(1, OptionTable(1).ParagraphValues(0), ReportSettings.SheetColumnCount, ConstrNum, ConstrVarList, False, "")
+        SpecParser.ParseIndexList(1, OptionTable(4).ParagraphValues(0), ReportSettings.SheetColumnCount, NumTotalVars, TotalVarList, False, "")
+        SpecParser.ParseIndexList(0, OptionTable(22).ParagraphValues(0), ReportSettings.SheetColumnCount, NumLabelVars, LabelVarList, False, "")
 
         'Constants
         ObjectiveType = CInt(OptionTable(9).ParagraphValues(0))

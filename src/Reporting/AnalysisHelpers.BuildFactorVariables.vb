@@ -109,20 +109,20 @@ Partial Module AnalysisHelpers
 
         If Found And np > 0 Then
             Ctr = 0
-            SpecParser.ParseIndexList(Ctr, t1(np).ParagraphValues(0), ReportSettings.ActiveSkin, dv, vl, False, "")
+            SpecParser.ParseIndexList(Ctr, t1(np).ParagraphValues(0), ReportSettings.SheetColumnCount, dv, vl, False, "")
         End If
 
         If FoundBoth Then
             If vp > 0 Then
                 Ctr = 0
-                SpecParser.ParseIndexList(Ctr, t1(vp).ParagraphValues(0), ReportSettings.ActiveSkin, dc, dpv, False, "")
+                SpecParser.ParseIndexList(Ctr, t1(vp).ParagraphValues(0), ReportSettings.SheetColumnCount, dc, dpv, False, "")
             End If
         ElseIf FoundTOnly Then
             If vt > 0 Then
                 Ctr = 0
                 ' NumXVars is only set here. Otherwise the caller's value is kept and still added
                 ' into the total below.
-                SpecParser.ParseIndexList(Ctr, t1(vt).ParagraphValues(0), ReportSettings.ActiveSkin, NumXVars, dpv, False, "")
+                SpecParser.ParseIndexList(Ctr, t1(vt).ParagraphValues(0), ReportSettings.SheetColumnCount, NumXVars, dpv, False, "")
             End If
         End If
 

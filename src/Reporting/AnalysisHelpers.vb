@@ -42,7 +42,7 @@ Partial Module AnalysisHelpers
         Dim m() As Integer
         ' Rows becomes the number of entries parsed from this list. With none it defaults to 7,
         ' the same default Width gets.
-        SpecParser.ParseIndexList(pnt, Frm(75).ParagraphValues(0), ReportSettings.ActiveSkin, ri.Rows, m, True, "")
+        SpecParser.ParseIndexList(pnt, Frm(75).ParagraphValues(0), ReportSettings.SheetColumnCount, ri.Rows, m, True, "")
         If ri.Rows = 0 Then ri.Rows = 7
         ReDim m(0)
         Dim t() As Integer

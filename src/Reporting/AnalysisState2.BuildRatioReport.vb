@@ -184,7 +184,7 @@ Partial Friend NotInheritable Class AnalysisState2
                 TertiaryFactors(1).Var.VarNo = LineCount
                 ColumnWriter.ResolveVariable(TertiaryFactors(1))
         End Select
-        SpecParser.ParseIndexList(0, ExtraSettings(12).Values(0), ReportSettings.ActiveSkin, _pageNumber, RankOrder, False, "")
+        SpecParser.ParseIndexList(0, ExtraSettings(12).Values(0), ReportSettings.SheetColumnCount, _pageNumber, RankOrder, False, "")
         ' With no group values, the loop makes a single pass and never looks up a group value.
         If _pageNumber > 0 Then
             _showDetails = True

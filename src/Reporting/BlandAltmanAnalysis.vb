@@ -122,8 +122,8 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
         Select Case _rowCount
 
             Case 0       'two independent variables
-                SpecParser.ParseIndexList(1, _measurementItems(16).ParagraphValues(0), ReportSettings.ActiveSkin, _analysis.NumVars1, _columnWidths, False, "")
-                SpecParser.ParseIndexList(1, _measurementItems(17).ParagraphValues(0), ReportSettings.ActiveSkin, _analysis.NumVars2, _rowHeights, False, "")
+                SpecParser.ParseIndexList(1, _measurementItems(16).ParagraphValues(0), ReportSettings.SheetColumnCount, _analysis.NumVars1, _columnWidths, False, "")
+                SpecParser.ParseIndexList(1, _measurementItems(17).ParagraphValues(0), ReportSettings.SheetColumnCount, _analysis.NumVars2, _rowHeights, False, "")
                 ' The two-variable layout needs exactly one variable on each side. Each of the
                 ' four checks stops at ERR2 with its own message.
                 If _analysis.NumVars1 = 0 Then
@@ -149,8 +149,8 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
                 _analysis.LoaCiType = 1
 
             Case 1        'two measurements per subject
-                SpecParser.ParseIndexList(1, _measurementItems(2).ParagraphValues(0), ReportSettings.ActiveSkin, _analysis.NumVars1, _columnWidths, False, "")
-                SpecParser.ParseIndexList(1, _measurementItems(3).ParagraphValues(0), ReportSettings.ActiveSkin, _analysis.NumVars2, _rowHeights, False, "")
+                SpecParser.ParseIndexList(1, _measurementItems(2).ParagraphValues(0), ReportSettings.SheetColumnCount, _analysis.NumVars1, _columnWidths, False, "")
+                SpecParser.ParseIndexList(1, _measurementItems(3).ParagraphValues(0), ReportSettings.SheetColumnCount, _analysis.NumVars2, _rowHeights, False, "")
                 ' Paired measurements reject only an empty side. More than one variable per side
                 ' is accepted here.
                 If _analysis.NumVars1 = 0 Then
@@ -169,9 +169,9 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
                 ' Repeated measures needs exactly one subject variable, in addition to one
                 ' variable on each side.
                 subjectVarCount = 0
-                SpecParser.ParseIndexList(1, _measurementItems(18).ParagraphValues(0), ReportSettings.ActiveSkin, subjectVarCount, _highlightIndices, False, "")
-                SpecParser.ParseIndexList(1, _measurementItems(26).ParagraphValues(0), ReportSettings.ActiveSkin, _analysis.NumVars1, _columnWidths, False, "")
-                SpecParser.ParseIndexList(1, _measurementItems(27).ParagraphValues(0), ReportSettings.ActiveSkin, _analysis.NumVars2, _rowHeights, False, "")
+                SpecParser.ParseIndexList(1, _measurementItems(18).ParagraphValues(0), ReportSettings.SheetColumnCount, subjectVarCount, _highlightIndices, False, "")
+                SpecParser.ParseIndexList(1, _measurementItems(26).ParagraphValues(0), ReportSettings.SheetColumnCount, _analysis.NumVars1, _columnWidths, False, "")
+                SpecParser.ParseIndexList(1, _measurementItems(27).ParagraphValues(0), ReportSettings.SheetColumnCount, _analysis.NumVars2, _rowHeights, False, "")
                 If subjectVarCount = 0 Then
                     _footnote = StringTable.GetString(913115)
                     GoTo ERR2

@@ -176,13 +176,13 @@ Namespace Reporting
             End If
             If ncod8 > 0 Then rd0 = MathHelper.ReadDouble(Cardpara(ncod8).ParagraphValues(0))
             If ncod5 > 0 Then
-                SpecParser.ParseIndexList(0, Cardpara(ncod5).ParagraphValues(0), ReportSettings.ActiveSkin, ncat, klass, False, "")
+                SpecParser.ParseIndexList(0, Cardpara(ncod5).ParagraphValues(0), ReportSettings.SheetColumnCount, ncat, klass, False, "")
             End If
             If ncod6 > 0 Then
-                SpecParser.ParseIndexList(0, Cardpara(ncod6).ParagraphValues(0), ReportSettings.ActiveSkin, nybin, binklass, False, "")
+                SpecParser.ParseIndexList(0, Cardpara(ncod6).ParagraphValues(0), ReportSettings.SheetColumnCount, nybin, binklass, False, "")
             End If
             If ncod7 > 0 Then
-                SpecParser.ParseIndexList(0, Cardpara(ncod7).ParagraphValues(0), ReportSettings.ActiveSkin, NYVARS, numklass, False, "")
+                SpecParser.ParseIndexList(0, Cardpara(ncod7).ParagraphValues(0), ReportSettings.SheetColumnCount, NYVARS, numklass, False, "")
             End If
             Breaks.NumYVars = ncat + nybin + NYVARS
             ' With nothing selected, FactorList and nymiss are left as the caller passed them.
@@ -274,7 +274,7 @@ Namespace Reporting
             toggle = True
 
             If toggle And ncod6 > 0 Then
-                SpecParser.ParseIndexList(0, Cardpara(ncod6).ParagraphValues(0), ReportSettings.ActiveSkin, ynum1, klass, False, "")
+                SpecParser.ParseIndexList(0, Cardpara(ncod6).ParagraphValues(0), ReportSettings.SheetColumnCount, ynum1, klass, False, "")
             End If
             Breaks.NumYVars = ynum1 + nybin + NYVARS
             If Breaks.NumYVars = 0 Then Exit Sub
@@ -370,16 +370,16 @@ Namespace Reporting
             End Select
 
             If toggle And ncod6 > 0 Then
-                SpecParser.ParseIndexList(0, Cardpara(ncod6).ParagraphValues(0), ReportSettings.ActiveSkin, ynum1, klass, False, "")
+                SpecParser.ParseIndexList(0, Cardpara(ncod6).ParagraphValues(0), ReportSettings.SheetColumnCount, ynum1, klass, False, "")
             End If
             ' Binned and numeric lists both fill klass2. Only one of them is ever parsed, so they
             ' cannot overwrite each other.
             If tog2 Then
                 If ncod7 > 0 Then
-                    SpecParser.ParseIndexList(0, Cardpara(ncod7).ParagraphValues(0), ReportSettings.ActiveSkin, nybin, klass2, False, "")
+                    SpecParser.ParseIndexList(0, Cardpara(ncod7).ParagraphValues(0), ReportSettings.SheetColumnCount, nybin, klass2, False, "")
                 End If
             ElseIf tog1 AndAlso ncod8 > 0 Then
-                SpecParser.ParseIndexList(0, Cardpara(ncod8).ParagraphValues(0), ReportSettings.ActiveSkin, NYVARS, klass2, False, "")
+                SpecParser.ParseIndexList(0, Cardpara(ncod8).ParagraphValues(0), ReportSettings.SheetColumnCount, NYVARS, klass2, False, "")
             End If
 
             Breaks.NumYVars = ynum1 + nybin + NYVARS

@@ -332,7 +332,7 @@ Partial Module ButtonMetrics
 
                 'do a check for a valid variable name
                 i = 0
-                SpecParser.ParseIndexList(i, Trim$(.Text), ReportSettings.ActiveSkin, nNum, vNum, True, sInstruct)
+                SpecParser.ParseIndexList(i, Trim$(.Text), ReportSettings.SheetColumnCount, nNum, vNum, True, sInstruct)
 
                 'For each variable mark valid variables
                 Dim bNoErr As Boolean
@@ -476,7 +476,7 @@ Partial Module ButtonMetrics
                         Return True
                     Case ValueKind.Plain, ValueKind.Other
                         Dim vNum As Integer = 0
-                        SpecParser.ParseIndexList(vNum, txt, ReportSettings.ActiveSkin, nNum, ValueList, True, sFieldName)
+                        SpecParser.ParseIndexList(vNum, txt, ReportSettings.SheetColumnCount, nNum, ValueList, True, sFieldName)
                     ' Numeric2, Textual and Coded parse the field's stored Values(0) rather than
                     ' txt. For these, txt only has to be non-blank.
                     Case ValueKind.Numeric2

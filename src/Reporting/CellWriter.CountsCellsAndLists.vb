@@ -132,7 +132,7 @@ Partial Module CellWriter
         Dim found As Integer = 0
         Dim numbers() As Integer = Nothing
         RefreshNames()
-        SpecParser.ParseIndexList(0, spec, ReportSettings.ActiveSkin, found, numbers, False, "")
+        SpecParser.ParseIndexList(0, spec, ReportSettings.SheetColumnCount, found, numbers, False, "")
         counts(item) = found
         If found > UBound(columns, 2) Then ReDim Preserve columns(UBound(columns, 1), found)
         For j As Integer = 1 To found

@@ -88,13 +88,13 @@ Partial Module CellWriter
     '---------------------------------------------------------------- variable names and properties
 
     ''' <summary>
-    ''' Reads the variable names from the variable sheet into ReportSettings: ActiveSkin is the
+    ''' Reads the variable names from the variable sheet into ReportSettings: SheetColumnCount is the
     ''' number of data sheet columns, Columns the names (C and the number where none is typed),
     ''' LevelNames the names upper-cased, and SortOrder the variables longest name first.
     ''' </summary>
     Sub RefreshNames()
         Dim count As Integer = DataSheet.ColumnCount
-        ReportSettings.ActiveSkin = count
+        ReportSettings.SheetColumnCount = count
         ReDim ReportSettings.Columns(count)
         ReDim ReportSettings.LevelNames(count)
         ReDim ReportSettings.SortOrder(count)

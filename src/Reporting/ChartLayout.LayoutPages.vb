@@ -33,7 +33,7 @@ Partial Friend NotInheritable Class ChartLayout
         ReDim Ranks(0)
 
         SpecParser.ParseIndexList(1, _
-            Blocks(1).ParagraphValues(0), ReportSettings.ActiveSkin, Lag, Ranks, False, "")
+            Blocks(1).ParagraphValues(0), ReportSettings.SheetColumnCount, Lag, Ranks, False, "")
 
         ' When no series is listed, Effects stays unsized and the series loop below runs zero
         ' times.
@@ -50,7 +50,7 @@ Partial Friend NotInheritable Class ChartLayout
         ' Ranks is reused for the factor list; the series numbers were already copied into
         ' Effects.
         SpecParser.ParseIndexList(0, _
-            Blocks(130).ParagraphValues(0), ReportSettings.ActiveSkin, _options.FactorCount, Ranks, False, "")
+            Blocks(130).ParagraphValues(0), ReportSettings.SheetColumnCount, _options.FactorCount, Ranks, False, "")
 
         If _options.FactorCount > 0 Then
             ReDim Factors(_options.FactorCount)

@@ -103,9 +103,9 @@ Partial Friend NotInheritable Class ContourGridBuilder
         ' Path is OffsetEnd + Depth + 1, and the last slot holds Pivot. With 3 variables and 2
         ' ticks, Path is 6.
         Path = 1 + OffsetEnd
-        SpecParser.ParseIndexList(0, SeriesInfos(35).Values(0), ReportSettings.ActiveSkin, Depth, TickIndices, False, "")
+        SpecParser.ParseIndexList(0, SeriesInfos(35).Values(0), ReportSettings.SheetColumnCount, Depth, TickIndices, False, "")
         ReDim LevelIndices(0)
-        SpecParser.ParseIndexList(0, SeriesInfos(130).Values(0), ReportSettings.ActiveSkin, Height, LevelIndices, False, "")
+        SpecParser.ParseIndexList(0, SeriesInfos(130).Values(0), ReportSettings.SheetColumnCount, Height, LevelIndices, False, "")
         Path = Path + Depth
         ReDim LabelIndices(Path)
         For Bank = 1 To OffsetEnd

@@ -39,7 +39,7 @@ Namespace Reporting
 
             ReDim IndexesA(0)
             ReDim IndexesB(0)
-            SpecParser.ParseIndexList(0, Entries(85).ParagraphValues(0), ReportSettings.ActiveSkin, Tally, IndexesA, False, "")
+            SpecParser.ParseIndexList(0, Entries(85).ParagraphValues(0), ReportSettings.SheetColumnCount, Tally, IndexesA, False, "")
 
             Direction = CInt(Entries(91).ParagraphValues(0))
 

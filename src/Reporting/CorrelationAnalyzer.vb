@@ -193,8 +193,8 @@ Namespace Reporting
             ' earlier run remains.
             ReDim XColumns(0)
             ReDim YColumns(0)
-            SpecParser.ParseIndexList(0, ReportSections(85).VarValue(0), ReportSettings.ActiveSkin, FirstRow, XColumns, False, "")
-            SpecParser.ParseIndexList(0, ReportSections(86).VarValue(0), ReportSettings.ActiveSkin, RowLimit, YColumns, False, "")
+            SpecParser.ParseIndexList(0, ReportSections(85).VarValue(0), ReportSettings.SheetColumnCount, FirstRow, XColumns, False, "")
+            SpecParser.ParseIndexList(0, ReportSections(86).VarValue(0), ReportSettings.SheetColumnCount, RowLimit, YColumns, False, "")
             RunningCount = ReportSections(91).VarValue(0)
             MaxValue = MathHelper.ReadDouble(ReportSections(151).VarValue(0))
             Offset = MathHelper.ReadDouble(ReportSections(165).VarValue(0))

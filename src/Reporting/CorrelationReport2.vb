@@ -151,9 +151,9 @@ Friend NotInheritable Class CorrelationReport2
         ReDim controlList(1)
 
         ' Fills numVars and varList with the analysed variables, 1-based.
-        SpecParser.ParseIndexList(1, controls(1).ParagraphValues(0), ReportSettings.ActiveSkin, numVars, varList, False, "")
+        SpecParser.ParseIndexList(1, controls(1).ParagraphValues(0), ReportSettings.SheetColumnCount, numVars, varList, False, "")
 
-        SpecParser.ParseIndexList(0, controls(2).ParagraphValues(0), ReportSettings.ActiveSkin, numControlVars, controlList, False, "")
+        SpecParser.ParseIndexList(0, controls(2).ParagraphValues(0), ReportSettings.SheetColumnCount, numControlVars, controlList, False, "")
 
         labelOption = CInt(controls(7).ParagraphValues(0))
 

@@ -80,7 +80,7 @@ Partial Friend NotInheritable Class CurveFitter
         FitSettings.FPT.rt1 = 52
         ' This is single-precision machine epsilon, 2^-23.
         Epsilon = 0.0000001192093
-        CellValuesA = New Object(ReportSettings.ActiveSkin) {}
+        CellValuesA = New Object(ReportSettings.SheetColumnCount) {}
         ' This leaves room past the last parameter. The highest label index used is ParamTotal +
         ' 1, at most 2 * NumWaves + 2, so 3 waves give 10 slots for at most 8 labels.
         ColumnCount = 2 * FitSettings.T.NumWaves + 4

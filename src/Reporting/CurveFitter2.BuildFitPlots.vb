@@ -47,8 +47,8 @@ Partial Friend NotInheritable Class CurveFitter2
         ' This value equals 2^-23, the single-precision machine epsilon.
         ConvergenceTol = 0.0000001192093
 
-        ReDim ResultRows(ReportSettings.ActiveSkin)
-        ReDim ValueSet(ReportSettings.ActiveSkin)
+        ReDim ResultRows(ReportSettings.SheetColumnCount)
+        ReDim ValueSet(ReportSettings.SheetColumnCount)
         ' All parameter arrays below are sized 0..SignCount, that is 0..11.
         SignCount = 11
         ReDim RowLabels(SignCount)

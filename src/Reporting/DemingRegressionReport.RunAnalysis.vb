@@ -30,7 +30,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
 		Regression.Y_InputType = CInt(FormatTable(1).ParagraphValues(0))
 		Select Case Regression.Y_InputType
 		Case Statistics.InputKind.SingleVariable 'One variable
-			SpecParser.ParseIndexList(1, FormatTable(3).ParagraphValues(0), ReportSettings.DefaultWidth, Regression.NumYVars, VarNos, False, "")
+			SpecParser.ParseIndexList(1, FormatTable(3).ParagraphValues(0), ReportSettings.SheetColumnCount, Regression.NumYVars, VarNos, False, "")
 			If Regression.NumYVars < 1 Then
 				ErrorMessage = ResourceStrings.GetText(997236)
 				GoTo L2
@@ -42,7 +42,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
 			Regression.YVars(1).Var.DataType = DataReader.GetDataType(Regression.YVars(1).Var.VarNo)
 			
 		Case Statistics.InputKind.VariableList 'List of variables
-			SpecParser.ParseIndexList(1, FormatTable(2).ParagraphValues(0), ReportSettings.DefaultWidth, Regression.NumYVars, VarNos, False, "")
+			SpecParser.ParseIndexList(1, FormatTable(2).ParagraphValues(0), ReportSettings.SheetColumnCount, Regression.NumYVars, VarNos, False, "")
 			' A list needs at least two variables. A single variable must be given through the
 			' one-variable option.
 			If Regression.NumYVars < 2 Then
@@ -60,7 +60,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
 		Regression.X_InputType = CInt(FormatTable(11).ParagraphValues(0))
 		Select Case Regression.X_InputType
 		Case Statistics.InputKind.SingleVariable 'One variable
-			SpecParser.ParseIndexList(1, FormatTable(13).ParagraphValues(0), ReportSettings.DefaultWidth, Regression.NumXVars, VarNos, False, "")
+			SpecParser.ParseIndexList(1, FormatTable(13).ParagraphValues(0), ReportSettings.SheetColumnCount, Regression.NumXVars, VarNos, False, "")
 			If Regression.NumXVars < 1 Then
 				ErrorMessage = ResourceStrings.GetText(997382)
 				GoTo L2
@@ -71,7 +71,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
 			Regression.XVars(1).Var.DataType = DataReader.GetDataType(Regression.XVars(1).Var.VarNo)
 			
 		Case Statistics.InputKind.VariableList 'List of variables
-			SpecParser.ParseIndexList(1, FormatTable(12).ParagraphValues(0), ReportSettings.DefaultWidth, Regression.NumXVars, VarNos, False, "")
+			SpecParser.ParseIndexList(1, FormatTable(12).ParagraphValues(0), ReportSettings.SheetColumnCount, Regression.NumXVars, VarNos, False, "")
 			If Regression.NumXVars < 2 Then
 				ErrorMessage = ResourceStrings.GetText(997445)
 				GoTo L2

@@ -55,7 +55,7 @@ Partial Friend NotInheritable Class DemingRegressionReport2
         InitRulers()
         Select Case _regression.Y_InputType
             Case Is = Regression.InputKind.IV
-                SpecParser.ParseIndexList(1, _plotSettings(3).Values(0), ReportSettings.ActiveSkin, _regression.NumYVars, varNumbers, False, "")
+                SpecParser.ParseIndexList(1, _plotSettings(3).Values(0), ReportSettings.SheetColumnCount, _regression.NumYVars, varNumbers, False, "")
                 ' Stopping here keeps varNumbers(1) from being read when the Y spec yields no
                 ' variable.
                 If _regression.NumYVars < 1 Then _errorMessage = StringTable.GetString(997236) : GoTo L2
@@ -67,7 +67,7 @@ Partial Friend NotInheritable Class DemingRegressionReport2
         End Select
         Select Case _regression.X_InputType
             Case Is = Regression.InputKind.IV
-                SpecParser.ParseIndexList(1, _plotSettings(13).Values(0), ReportSettings.ActiveSkin, _regression.NumXVars, varNumbers, False, "")
+                SpecParser.ParseIndexList(1, _plotSettings(13).Values(0), ReportSettings.SheetColumnCount, _regression.NumXVars, varNumbers, False, "")
                 If _regression.NumXVars < 1 Then _errorMessage = StringTable.GetString(997382) : GoTo L2
                 ReDim _regression.XVars(1)
                 _regression.XVars(1).Var.VarNo = varNumbers(1)

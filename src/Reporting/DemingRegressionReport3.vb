@@ -71,7 +71,7 @@ Partial Friend NotInheritable Class DemingRegressionReport3
 
         Select Case Analysis.Y_InputType
             Case Regression.InputKind.VariableInput
-                Call SpecParser.ParseIndexList(1, PlotOptions(3).ParagraphValues(0), ReportSettings.ActiveSkin, Analysis.NumYVars, varNumbers, False, "")
+                Call SpecParser.ParseIndexList(1, PlotOptions(3).ParagraphValues(0), ReportSettings.SheetColumnCount, Analysis.NumYVars, varNumbers, False, "")
                 ' At least one Y variable is required. Only the first parsed index is used, and
                 ' the arrays are used from index 1.
                 If Analysis.NumYVars < 1 Then ErrorMessage = StringTable.GetString(997236) : GoTo ShowError
@@ -83,7 +83,7 @@ Partial Friend NotInheritable Class DemingRegressionReport3
 
         Select Case Analysis.X_InputType
             Case Regression.InputKind.VariableInput
-                Call SpecParser.ParseIndexList(1, PlotOptions(13).ParagraphValues(0), ReportSettings.ActiveSkin, Analysis.NumXVars, varNumbers, False, "")
+                Call SpecParser.ParseIndexList(1, PlotOptions(13).ParagraphValues(0), ReportSettings.SheetColumnCount, Analysis.NumXVars, varNumbers, False, "")
                 If Analysis.NumXVars < 1 Then ErrorMessage = StringTable.GetString(997382) : GoTo ShowError
                 ReDim Analysis.XVars(1)
                 Analysis.XVars(1).Var.VarNo = varNumbers(1)

@@ -53,7 +53,7 @@ Partial Friend NotInheritable Class ExperimentReport
 		If Len(Summary) = 1 Then
 			' A single letter maps to a factor by its code, "A" to 1, "B" to 2.
 			SuffixLength = Asc(Summary) - 64
-			If SuffixLength > 0 And SuffixLength < ReportSettings.ActiveSkin Then
+			If SuffixLength > 0 And SuffixLength < ReportSettings.SheetColumnCount Then
 				Summary = Summary & StringTable.GetString(49370) & FactorsByIndex(SuffixLength).VarName & StringTable.GetString(36888)
 			End If
 		End If

@@ -120,7 +120,7 @@ Partial Friend NotInheritable Class ExperimentReport
       ReDim Matrix(ExperimentCount, Offset)
       ReDim Grid(ExperimentCount, Offset)
       RowCountN = 0
-      ReDim RawValues(ReportSettings.ActiveSkin)
+      ReDim RawValues(ReportSettings.SheetColumnCount)
       RowCounter = 0
       For Index = 1 To ExperimentCount
          If (Index Mod 20 = 0) Then

@@ -130,7 +130,7 @@ Partial Module FilterEngine
 
         UpperName = UCase(Name)
 
-        For I = 1 To ReportSettings.ActiveSkin
+        For I = 1 To ReportSettings.SheetColumnCount
             If ReportSettings.LevelNames(I) = UpperName Then
                 FindVariableIndex = I
                 Exit For
@@ -198,8 +198,8 @@ StartOver:
             'If the variable is being filtered by its index
             If IsNumeric(Param1) Then
                 Temp3 = CInt(Param1)
-                If Temp3 > ReportSettings.ActiveSkin Then
-                    Temp3 = ReportSettings.ActiveSkin
+                If Temp3 > ReportSettings.SheetColumnCount Then
+                    Temp3 = ReportSettings.SheetColumnCount
                 End If
                 If Temp3 < 1 Then
                     Temp3 = 1

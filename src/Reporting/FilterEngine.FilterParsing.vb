@@ -143,7 +143,7 @@ Partial Module FilterEngine
 		
 		' All filter cells are cleared first, so variables with no remaining condition end up
 		' empty.
-		For i = 1 To ReportSettings.ActiveSkin
+		For i = 1 To ReportSettings.SheetColumnCount
 			
 			CellWriter.GetVarInfo(ChartColumnCodes.Filter, i, VarInfo)
 			If VarInfo.Filter <> "" Then
@@ -187,7 +187,7 @@ Partial Module FilterEngine
 		For i = 1 To k
 			VarInfo.Filter = ""
 			List(i) = VB.UCase(List(i))
-			For j = 1 To ReportSettings.ActiveSkin
+			For j = 1 To ReportSettings.SheetColumnCount
 				If List(i) = ReportSettings.VariableNames(j) Then
 					junk = j
 					Exit For

@@ -11,7 +11,7 @@ Partial Module FilterEngine
             filterCol As Integer
 
         'Kill the icon from non-locking cols
-        For col = 1 To ReportSettings.ActiveSkin
+        For col = 1 To ReportSettings.SheetColumnCount
             ' Every header icon is cleared first, so icons for columns that are no longer
             ' transformed or filtered do not linger. The loop is 1-based and header cells are
             ' 0-based, hence col - 1.
@@ -207,7 +207,7 @@ Partial Module FilterEngine
         AppContext.ActiveDocument.GridForm.TableLayoutPanel1.SuspendLayout()
 
         'Show all rows
-        For rowIndex = 1 To ReportSettings.ActiveTheme
+        For rowIndex = 1 To ReportSettings.SheetRowCount
             AppContext.ActiveDocument.GridForm.DataSheet.Rows(rowIndex - 1).Visible = True
         Next
 
@@ -275,7 +275,7 @@ Partial Module FilterEngine
             Else
                 .DocumentState.HideFlaggedRows = False
 
-                For visibleIndex = 1 To ReportSettings.ActiveTheme
+                For visibleIndex = 1 To ReportSettings.SheetRowCount
                     AppContext.ActiveDocument.GridForm.DataSheet.Rows(visibleIndex - 1).Visible = True
                 Next
 
@@ -362,7 +362,7 @@ Partial Module FilterEngine
                 ' hence the - 1). If no later row is visible, the active cell stays on the hidden
                 ' row. For example, with active row 10 hidden, row 11 hidden and row 12 visible,
                 ' the cell moves to row 12 in the same column.
-                For rowIndex = .ActiveRowIndex To ReportSettings.ActiveTheme - 1
+                For rowIndex = .ActiveRowIndex To ReportSettings.SheetRowCount - 1
                     If .Rows(rowIndex).Visible Then
                         'if the .row is visible
 

@@ -111,7 +111,7 @@ Finish:
     ''' </summary>
     Public Sub HighlightRow(ByVal row As Integer)
         Dim readCount As Integer
-        Dim values(ReportSettings.ActiveSkin) As Object
+        Dim values(ReportSettings.SheetColumnCount) As Object
         Dim varIndex As Integer
         With AppContext.ActiveDocument.GridWindow
             ' The read and the evaluation below take the row from Filters(0).CurrentRow, not from

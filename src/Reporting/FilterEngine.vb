@@ -278,8 +278,8 @@ ParseError:
       AppContext.ActiveDocument.GetGridForm().GetOutputSheet().Cells(9, 0).ForeColor = DefaultColor
       AppContext.ActiveDocument.GetGridForm().GetTransposedSheet().Cells(0, 9).ForeColor = DefaultColor
 
-      AppContext.ActiveDocument.GetGridForm().GetOutputSheet().Cells(8, 0, 8, ReportSettings.ActiveSkin - 1).ForeColor = DefaultColor
-      AppContext.ActiveDocument.GetGridForm().GetTransposedSheet().Cells(0, 8, ReportSettings.ActiveSkin - 1, 8).ForeColor = DefaultColor
+      AppContext.ActiveDocument.GetGridForm().GetOutputSheet().Cells(8, 0, 8, ReportSettings.SheetColumnCount - 1).ForeColor = DefaultColor
+      AppContext.ActiveDocument.GetGridForm().GetTransposedSheet().Cells(0, 8, ReportSettings.SheetColumnCount - 1, 8).ForeColor = DefaultColor
 
     Else
 

@@ -263,7 +263,7 @@ Module FilterFileUtilities
     End Function
 
     Public Sub ApplyFilterSelection(ByRef SheetWithFilter As SheetView, ByRef TheFilter As ImportModels.FilterType, Optional ByVal SetActiveCell As Boolean = True)
-        Dim FirstCol As Integer = ReportSettings.ActiveSkin
+        Dim FirstCol As Integer = ReportSettings.SheetColumnCount
         Dim i, h As Integer
         Dim IsNew As Boolean
         Dim VarsUsed As Integer
@@ -291,7 +291,7 @@ Module FilterFileUtilities
                         Next
                         If Not IsNew Then
                             VarsUsed += 1
-                            ' FirstCol starts at ActiveSkin and becomes the smallest variable
+                            ' FirstCol starts at SheetColumnCount and becomes the smallest variable
                             ' number seen.
                             FirstCol = CInt(MathHelper.MinValue(NuOf, FirstCol))
                             vars(VarsUsed) = NuOf

@@ -545,7 +545,7 @@ Completed:
     Private Sub PrepareFitDataAndRange(ByRef fit As FitModels.CFitType)
         'quick check for no time data for reexpressing data
         Dim errorRow As Integer
-        Dim values(ReportSettings.ActiveSkin) As Object
+        Dim values(ReportSettings.SheetColumnCount) As Object
         CurveFitRoutines.PrepareFitData(fit.FPT, fit.Vt, values, fit.ResidTran, fit.PredVal, fit.XPwr, fit.ResidRaw, fit.XTran, fit.YTran, fit.XRaw, fit.YRaw, errorRow)
         ' An empty range spec is replaced by the default and written back into the shared cell, so
         ' later runs see that default.
@@ -574,7 +574,7 @@ Completed:
     ''' </summary>
     Private Sub CompareFits(ByRef fit As FitModels.CFitType, ByRef initFit As FitModels.CFitType)
         Dim errorRow As Integer
-        Dim values(ReportSettings.ActiveSkin) As Object
+        Dim values(ReportSettings.SheetColumnCount) As Object
         'Calculator for the residuals
         PrepareFitData(fit, _
                 initFit, _

@@ -69,7 +69,7 @@ Partial Module FormulaParser2
         If FormulaParser.VariableNumber Is Nothing Then Initialize()
         Dim changed As Boolean = False
         Dim lastRow As Integer = Math.Min(toRow, CellWriter.GetCount())
-        For target As Integer = 1 To ReportSettings.ActiveSkin
+        For target As Integer = 1 To ReportSettings.SheetColumnCount
             Dim info As ImportModels.VarInfoType
             CellWriter.ReadVarInfo(ImportModels.ChartColumnCodes.Type2, target, info)
             If Trim(info.Transform) = "" Then Continue For
@@ -80,7 +80,7 @@ Partial Module FormulaParser2
             Dim inputs() As Integer = program.Where(Function(t) t.Kind = FormulaParser.TokenKind.Variable).Select(Function(t) t.VarNo).Distinct().ToArray()
             If inputs.Contains(target) Then Continue For
             If firstColumn > 0 AndAlso Not inputs.Any(Function(v) v >= firstColumn AndAlso v <= lastColumn) Then Continue For
-            Dim values(ReportSettings.ActiveSkin) As Object
+            Dim values(ReportSettings.SheetColumnCount) As Object
             For row As Integer = Math.Max(1, fromRow) To lastRow
                 If Not silent AndAlso row Mod 1000 = 0 Then CellWriter.ShowStatus(CStr(row), False, False)
                 For Each v As Integer In inputs

@@ -20,7 +20,7 @@ Partial Friend NotInheritable Class GridBuilder
         _sortKey = CellWriter.GetCount()
         _spacing = 1
         _padding = _sortKey
-        _valueObjects = New Object(ReportSettings.ActiveSkin) {}
+        _valueObjects = New Object(ReportSettings.SheetColumnCount) {}
         _rowCount = 0
         _dataRecords = New PrintRecords.RowInfo(_padding) {}
 

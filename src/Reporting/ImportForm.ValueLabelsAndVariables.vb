@@ -7,10 +7,10 @@ Namespace Reporting
             Dim nextCount, valueCount As Integer
             Dim nFound As Integer = 0
             Dim sName As String
-            Dim colList(ReportSettings.ActiveSkin) As Integer
+            Dim colList(ReportSettings.SheetColumnCount) As Integer
             Dim nCol, nLevel, k, nRow As Integer
 
-            For nCol = 1 To ReportSettings.ActiveSkin
+            For nCol = 1 To ReportSettings.SheetColumnCount
                 sName = CStr(CellWriter.GetCell(AppContext.ActiveDocument.GetDocument().VariableSheet(), 5, nCol))
                 If sName <> "" Then
                     ' Names containing string 198807 skip the level lookup and get a different
@@ -19,7 +19,7 @@ Namespace Reporting
                     If InStr(sName, StringTable.GetString(198807)) <> 0 Then
                         AppContext.ActiveDocument.GetDocument().VariableSheet().SetValue(4, nCol - 1, StringTable.GetString(476995) & sName & StringTable.GetString(36888))
                     Else
-                        For nLevel = 1 To ReportSettings.ActiveSkin
+                        For nLevel = 1 To ReportSettings.SheetColumnCount
                             If UCase(sName) = ReportSettings.LevelNames(nLevel) Then
                                 nFound = nFound + 1
                                 colList(nFound) = nLevel
@@ -69,7 +69,7 @@ Namespace Reporting
             Dim tVar As ImportModels.VarInfoType
             Dim nVarNo As Integer
 
-            For nVarNo = 1 To ReportSettings.ActiveSkin
+            For nVarNo = 1 To ReportSettings.SheetColumnCount
                 CellWriter.ReadVarInfo(ImportModels.ChartColumnCodes.Type2, nVarNo, tVar)
                 If tVar.Transform <> "" Then
                     ' MarkTransforms runs for every variable with a non-empty transform, before
@@ -104,7 +104,7 @@ Namespace Reporting
             Dim nObs, nFirstCount, nRows, nThirdCount As Integer
             Dim nTokens As Integer = 0
             Dim nStatus As Integer = 0
-            Dim nMaxVars As Integer = ReportSettings.ActiveSkin
+            Dim nMaxVars As Integer = ReportSettings.SheetColumnCount
             Dim tokens() As DataTypes.ValueType
             Dim ranges() As Variables.RangeBounds
             Dim values() As Object

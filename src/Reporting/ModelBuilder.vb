@@ -181,8 +181,8 @@ Module ModelBuilder
 
             count = 0
             ' The default of 256 becomes the upper column bound and stays set after this call.
-            If (ReportSettings.ActiveSkin = 0) Then
-                ReportSettings.ActiveSkin = 256
+            If (ReportSettings.SheetColumnCount = 0) Then
+                ReportSettings.SheetColumnCount = 256
             End If
 
             For termIndex = 1 To termCount
@@ -194,8 +194,8 @@ Module ModelBuilder
                         MathHelper.Swap(firstColumn, lastColumn)
                     End If
 
-                    ' Ranges outside 1..ActiveSkin are dropped without an error.
-                    If (0 < firstColumn And lastColumn <= ReportSettings.ActiveSkin And firstColumn <= ReportSettings.ActiveSkin And lastColumn > 0) Then
+                    ' Ranges outside 1..SheetColumnCount are dropped without an error.
+                    If (0 < firstColumn And lastColumn <= ReportSettings.SheetColumnCount And firstColumn <= ReportSettings.SheetColumnCount And lastColumn > 0) Then
                         ' A range adds one entry per column, and all of them share the term's
                         ' reference and type. For example, 3..5 adds three entries.
                         For column = firstColumn To lastColumn

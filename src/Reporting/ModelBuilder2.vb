@@ -58,17 +58,17 @@ Namespace Reporting
 					ic = StringSplitter.SplitBlanks(c2, ind)
 				End If
 				V = 0
-				' An ActiveSkin of 0 is treated as 256 and written back to ReportSettings, so the
+				' A SheetColumnCount of 0 is treated as 256 and written back to ReportSettings, so the
 				' value persists for later calls. It caps the column numbers accepted.
-				If ReportSettings.ActiveSkin = 0 Then ReportSettings.ActiveSkin = 256
+				If ReportSettings.SheetColumnCount = 0 Then ReportSettings.SheetColumnCount = 256
 				For r = 1 To ic
 					ParseTermSpec(ind(r), lcol, rcol, xvalue, xtype, cVarsFound, errCol)
 					If lcol > 0 Then
 						' A reversed range is accepted and swapped.
 						If lcol > rcol Then MathHelper.Swap(lcol, rcol)
-						' Items whose columns fall outside 1..ActiveSkin are dropped without an
+						' Items whose columns fall outside 1..SheetColumnCount are dropped without an
 						' error.
-						If 0 < lcol And rcol <= ReportSettings.ActiveSkin And lcol <= ReportSettings.ActiveSkin And rcol > 0 Then
+						If 0 < lcol And rcol <= ReportSettings.SheetColumnCount And lcol <= ReportSettings.SheetColumnCount And rcol > 0 Then
 							' Every column in the range becomes its own factor with the same
 							' coding and reference, so columns 3 to 5 add three factors.
 							For cInterval = lcol To rcol
@@ -178,12 +178,12 @@ Namespace Reporting
 					ic = StringSplitter.SplitBlanks(c2, ind)
 				End If
 				V = 0
-				If ReportSettings.ActiveSkin = 0 Then ReportSettings.ActiveSkin = 256
+				If ReportSettings.SheetColumnCount = 0 Then ReportSettings.SheetColumnCount = 256
 				For r = 1 To ic
 					ParseTermSpec(ind(r), lcol, rcol, xvalue, xtype, cVarsFound, errCol)
 					If lcol > 0 Then
 						If lcol > rcol Then MathHelper.Swap(lcol, rcol)
-						If 0 < lcol And rcol <= ReportSettings.ActiveSkin And lcol <= ReportSettings.ActiveSkin And rcol > 0 Then
+						If 0 < lcol And rcol <= ReportSettings.SheetColumnCount And lcol <= ReportSettings.SheetColumnCount And rcol > 0 Then
 							For cInterval = lcol To rcol
 								V = V + 1
 								If V > iMax Then
@@ -1619,7 +1619,7 @@ Namespace Reporting
 					If IsNumeric(inval(1)) Then
 						LowCatNum = CInt(MathHelper.ToNumber(inval(1)))
 					Else
-						LowCatNum = ReportSettings.ActiveSkin
+						LowCatNum = ReportSettings.SheetColumnCount
 						StringSplitter.FindIndex(ReportSettings.LevelNames, LowCatNum, UCase(inval(1)))
 						LowCatNum = LowCatNum + 1
 					End If
@@ -1628,14 +1628,14 @@ Namespace Reporting
 					If IsNumeric(inval(1)) Then
 						LowCatNum = CInt(MathHelper.ToNumber(inval(1)))
 					Else
-						LowCatNum = ReportSettings.ActiveSkin
+						LowCatNum = ReportSettings.SheetColumnCount
 						StringSplitter.FindIndex(ReportSettings.LevelNames, LowCatNum, UCase(inval(1)))
 						LowCatNum = LowCatNum + 1
 					End If
 					If IsNumeric(inval(2)) Then
 						HighCatNum = CInt(MathHelper.ToNumber(inval(2)))
 					Else
-						HighCatNum = ReportSettings.ActiveSkin
+						HighCatNum = ReportSettings.SheetColumnCount
 						StringSplitter.FindIndex(ReportSettings.LevelNames, HighCatNum, UCase(inval(2)))
 						HighCatNum = HighCatNum + 1
 					End If

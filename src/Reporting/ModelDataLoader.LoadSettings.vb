@@ -328,7 +328,7 @@ Namespace Reporting
                 x = 0
                 For gr = 1 To 1
                     x = x + 1
-                    Call SpecParser.ParseIndexList(0, timeVar, ReportSettings.ActiveSkin, repeatedVar, groupVarIds, False, "")
+                    Call SpecParser.ParseIndexList(0, timeVar, ReportSettings.SheetColumnCount, repeatedVar, groupVarIds, False, "")
                     With .AC(x)
                         patternNo = 1
                         .PatternName = StringTable.GetString(863924)

@@ -616,7 +616,7 @@ Namespace Reporting
                     With PoolBase.CovSpecs(k)
                         .EType = CovType
                         .SubjectVar = SubjList(1).Var.VarNo
-                        SpecParser.ParseIndexList(0, Parms(Pos2).Opts(0), ReportSettings.ActiveSkin, NumIds, IdList, False, "")
+                        SpecParser.ParseIndexList(0, Parms(Pos2).Opts(0), ReportSettings.SheetColumnCount, NumIds, IdList, False, "")
 
                         If (NumIds >= 1) Then
                             .CovVar.Id = IdList(1)
@@ -680,7 +680,7 @@ Namespace Reporting
                 ' number.
                 If CBool(Parms(Pos1).Opts(0)) Then
                     k = k + 1
-                    SpecParser.ParseIndexList(0, Parms(Pos2).Opts(0), ReportSettings.ActiveSkin, NumIds, IdList, False, "")
+                    SpecParser.ParseIndexList(0, Parms(Pos2).Opts(0), ReportSettings.SheetColumnCount, NumIds, IdList, False, "")
                     With PoolBase.Repeated(k)
                         PatternNo = CInt(Parms(Pos1).Opts(0))
                         Select Case PatternNo

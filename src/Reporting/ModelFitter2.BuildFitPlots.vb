@@ -30,7 +30,7 @@ Partial Friend NotInheritable Class ModelFitter2
         ReportSettings.RulerCounter = 0
         FitParameters.FPT.rt1 = 52
         Epsilon = 1.192093E-07
-        ReDim TableCells(ReportSettings.ActiveSkin)
+        ReDim TableCells(ReportSettings.SheetColumnCount)
         DisplayCount = 31
         ' With DisplayCount = 31, every array sized from it has indices 0 through 31 (32
         ' elements).

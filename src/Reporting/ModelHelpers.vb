@@ -164,7 +164,7 @@ Module ModelHelpers
             If names = "" Then Continue For
             Dim found As Integer
             Dim numbers() As Integer = Nothing
-            SpecParser.ParseIndexList(0, names, ReportSettings.ActiveSkin, found, numbers, True, message)
+            SpecParser.ParseIndexList(0, names, ReportSettings.SheetColumnCount, found, numbers, True, message)
             Dim product As New List(Of Integer)
             For i As Integer = 1 To found
                 Dim varNo As Integer = numbers(i)

@@ -151,8 +151,8 @@ Namespace Reporting
 
 			ReportSettings.RulerCounter = 0
 			Me._epsilon = 0.0000001192093
-			ReDim Me._rawValues(ReportSettings.ActiveSkin)
-			ReDim Me._varInfo(ReportSettings.ActiveSkin)
+			ReDim Me._rawValues(ReportSettings.SheetColumnCount)
+			ReDim Me._varInfo(ReportSettings.SheetColumnCount)
 
 			ReDim Me._powerNames(Me._maxPower)
 			Me._powerNames(1) = StringTable.GetString(924253)

@@ -138,17 +138,17 @@ Module ModelUtilities
                 i = StringSplitter.SplitTerms(sXVars, tList)
             End If
             Ok = 0
-            ' A zero ActiveSkin would reject every column in the range check below, so 256 is used
+            ' A zero SheetColumnCount would reject every column in the range check below, so 256 is used
             ' as the limit in that case.
-            If ReportSettings.ActiveSkin = 0 Then ReportSettings.ActiveSkin = 256
+            If ReportSettings.SheetColumnCount = 0 Then ReportSettings.SheetColumnCount = 256
             For xx = 1 To i
                 ModelBuilder2.ParseTermSpec(tList(xx), FirstCol, LastCol, RefStr, TermType, InCol, MaxCol)
                 If FirstCol > 0 Then
                     ' Reversed ranges are swapped, so 7..3 expands to the same columns as 3..7.
                     If FirstCol > LastCol Then MathHelper.Swap(FirstCol, LastCol)
-                    ' Columns outside 1..ActiveSkin are dropped without error. Because of the
+                    ' Columns outside 1..SheetColumnCount are dropped without error. Because of the
                     ' default set above, the upper bound is never 0.
-                    If 0 < FirstCol And LastCol <= ReportSettings.ActiveSkin And FirstCol <= ReportSettings.ActiveSkin And LastCol > 0 Then
+                    If 0 < FirstCol And LastCol <= ReportSettings.SheetColumnCount And FirstCol <= ReportSettings.SheetColumnCount And LastCol > 0 Then
                         For Col = FirstCol To LastCol
                             Ok = Ok + 1
                             ' The arrays grow in blocks of 100. For example, the 101st column

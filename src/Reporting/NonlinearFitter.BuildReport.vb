@@ -19,8 +19,8 @@ Namespace Reporting
             SentinelValue = Math.Abs(-1.7E+308)
             ' 1.192093E-07 is the single-precision machine epsilon, 2^-23.
             Tolerance = 1.192093E-07
-            ReDim ValueArray(ReportSettings.ActiveSkin)
-            ReDim VariableValues(ReportSettings.ActiveSkin)
+            ReDim ValueArray(ReportSettings.SheetColumnCount)
+            ReDim VariableValues(ReportSettings.SheetColumnCount)
             ' Up to 30 parameters. The arrays are sized 0 to 30 and used from index 1.
             SpareCounter28 = 30
             ReDim RawTokens(SpareCounter28)

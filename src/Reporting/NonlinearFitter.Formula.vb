@@ -121,7 +121,7 @@ Partial Friend NotInheritable Class NonlinearFitter
             End If
         Next CharPosition
         LongestNameLength = 0
-        For InnerIndex = 1 To ReportSettings.ActiveSkin
+        For InnerIndex = 1 To ReportSettings.SheetColumnCount
             CandidateNameLength = Len(ReportSettings.Columns(InnerIndex))
             If CandidateNameLength > LongestNameLength Then
                 LongestNameLength = CandidateNameLength
@@ -140,7 +140,7 @@ Partial Friend NotInheritable Class NonlinearFitter
         ' it.
         Do While NameLength >= 1
             If NameLength <= LongestNameLength Then
-                For InnerIndex = 1 To ReportSettings.ActiveSkin
+                For InnerIndex = 1 To ReportSettings.SheetColumnCount
                     UpperCaseToken = UCase(ReportSettings.Columns(InnerIndex))
                     If Len(UpperCaseToken) = NameLength Then
                         If InStr(FormulaText, UpperCaseToken) > 0 Then

@@ -139,8 +139,8 @@ Partial Friend NotInheritable Class NonlinearFitter
 		InputTokens(LoopIndex) = CurrentChar
 		ValueFormatter.TrimText(CurrentChar, StringTable.GetString(545872))
 		VariableOrder(VariableCount) = CInt(MathHelper.ParseValue(CurrentChar))
-		' The index must lie between 1 and ReportSettings.ActiveSkin.
-		If VariableOrder(VariableCount) < 1 Or VariableOrder(VariableCount) > ReportSettings.ActiveSkin Then
+		' The index must lie between 1 and ReportSettings.SheetColumnCount.
+		If VariableOrder(VariableCount) < 1 Or VariableOrder(VariableCount) > ReportSettings.SheetColumnCount Then
 			ErrorMessage = StringTable.GetString(811426) & VariableOrder(VariableCount) & StringTable.GetString(1174337)
 			Exit Sub
 		End If

@@ -15,8 +15,8 @@ Partial Friend NotInheritable Class RegressionEngine
 		Dim firstColumn, secondColumn As Integer
 		FitArrayHelper.Initialize(2, ScatterPlots)
 		Sigma2 = 1.192093E-07
-		RawCells = New Object(ReportSettings.ActiveSkin) {}
-		ValueTypes = New DataTypes.ValueType(ReportSettings.ActiveSkin) {}
+		RawCells = New Object(ReportSettings.SheetColumnCount) {}
+		ValueTypes = New DataTypes.ValueType(ReportSettings.SheetColumnCount) {}
 		Labels(1) = StringTable.GetString(924253)
 		Labels(2) = StringTable.GetString(924268)
 		Labels(3) = StringTable.GetString(924275)
@@ -47,7 +47,7 @@ Partial Friend NotInheritable Class RegressionEngine
 		PlotParms.LabTranY = ValueFormatter.ResolveLabel(0, Labels(PlotParms.YTransNo), StringTable.GetString(3922), PlotParms.LabY)
 
 		ObsCount = 0
-		' This replaces the ValueTypes array allocated earlier from ActiveSkin.
+		' This replaces the ValueTypes array allocated earlier from SheetColumnCount.
 		ReDim ValueTypes(5)
 		For LoopIndex = 1 To 5
 			' Each setting row number is a two-character field of the string. Entry 1 reads

@@ -148,15 +148,15 @@ Partial Friend NotInheritable Class RegressionReport3
 		_blockSize = CInt(_outputSections(33).ParagraphValues(0))
 
 		SpecParser.ParseIndexList(1, _outputSections(1).ParagraphValues(0), _
-		   ReportSettings.ActiveSkin, _varCount, _responseIndexes, _
+		   ReportSettings.SheetColumnCount, _varCount, _responseIndexes, _
 		   False, "")
 
 		SpecParser.ParseIndexList(0, _outputSections(2).ParagraphValues(0), _
-				ReportSettings.ActiveSkin, _termCount, _variableIndexes, _
+				ReportSettings.SheetColumnCount, _termCount, _variableIndexes, _
 			   False, "")
 
 		SpecParser.ParseIndexList(0, _outputSections(3).ParagraphValues(0), _
-			   ReportSettings.ActiveSkin, _predictorCount, _groupIndexes, _
+			   ReportSettings.SheetColumnCount, _predictorCount, _groupIndexes, _
 			   False, "")
 
 		' An empty term list together with an empty group list raises error 32766. The handler

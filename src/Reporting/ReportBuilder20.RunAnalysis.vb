@@ -53,10 +53,10 @@ Partial Friend NotInheritable Class ReportBuilder20
         ' other value takes slot 50 and forces the factor count to zero.
         Select Case _chartStyles(48).Values(0)
             Case 0
-                SpecParser.ParseIndexList(1, _chartStyles(1).Values(0), ReportSettings.ActiveSkin, _tableColumns, _rankCounts, False, "")
+                SpecParser.ParseIndexList(1, _chartStyles(1).Values(0), ReportSettings.SheetColumnCount, _tableColumns, _rankCounts, False, "")
                 ColumnWriter.ReadFactors(_factorLevels, 2, 0, _data.FactorCount, _chartStyles)
             Case Else
-                SpecParser.ParseIndexList(1, _chartStyles(50).Values(0), ReportSettings.ActiveSkin, _tableColumns, _rankCounts, False, "")
+                SpecParser.ParseIndexList(1, _chartStyles(50).Values(0), ReportSettings.SheetColumnCount, _tableColumns, _rankCounts, False, "")
                 _data.FactorCount = 0
         End Select
 

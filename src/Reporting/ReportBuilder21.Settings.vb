@@ -395,7 +395,7 @@ Partial Friend NotInheritable Class ReportBuilder21
         End If
         ' ParseIndexList returns its count in ColumnOffset and fills _indexBuffer from index 1,
         ' which the loop below relies on.
-        SpecParser.ParseIndexList(0, _sectionItems(81).ParagraphValues(0), ReportSettings.ActiveSkin, ColumnOffset, _indexBuffer, False, "")
+        SpecParser.ParseIndexList(0, _sectionItems(81).ParagraphValues(0), ReportSettings.SheetColumnCount, ColumnOffset, _indexBuffer, False, "")
         If (ColumnOffset > 0) Then
             ReDim _frontComponents(ColumnOffset)
             For ColumnIndex = (1) To ColumnOffset

@@ -77,7 +77,7 @@ Partial Friend NotInheritable Class ReportBuilder26
         ' This fills _lineSpacing with the number of selected variables and _sectionStarts with
         ' their positions. If no variable is selected, the loop below does not run, but the
         ' settings report is still written.
-        SpecParser.ParseIndexList(1, _plotSeries(2).ParagraphValues(0), ReportSettings.ActiveSkin, _lineSpacing, _sectionStarts, False, "")
+        SpecParser.ParseIndexList(1, _plotSeries(2).ParagraphValues(0), ReportSettings.SheetColumnCount, _lineSpacing, _sectionStarts, False, "")
 
         'Subtype of T-test
         _statistics.SubType = _plotSeries(3).ParagraphValues(0)

@@ -33,7 +33,7 @@ Partial Friend NotInheritable Class ReportBuilder9
 		Number112 = CInt(Entries(13).EV(0))
 		Number111 = CInt(Entries(14).EV(0))
 		ReDim Indices03(0)
-        SpecParser.ParseIndexList(1, Entries(1).EV(0), ReportSettings.ActiveSkin, Number110, Indices03, False, "")
+        SpecParser.ParseIndexList(1, Entries(1).EV(0), ReportSettings.SheetColumnCount, Number110, Indices03, False, "")
 		ColumnWriter.LoadFactors(Factors03, 6, 0, Number109, Entries)
 		Number117 = 0
 

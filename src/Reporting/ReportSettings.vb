@@ -571,16 +571,10 @@ Module ReportSettings
     Public SortOrder() As Integer = New Integer(0) {}
 
     ''' <summary>The number of columns of the data sheet.</summary>
-    Public ActiveSkin As Integer = 256
-
-    Public ReadOnly Property DefaultWidth As Integer
-        Get
-            Return ActiveSkin
-        End Get
-    End Property
+    Public SheetColumnCount As Integer = 256
 
     ''' <summary>The number of rows of the data sheet.</summary>
-    Public ActiveTheme As Integer
+    Public SheetRowCount As Integer
 
     Public Options As SelectionOptions
     Public FixedTextFileFormat As String

@@ -346,7 +346,7 @@ Module ScatterPlotReport2
 		Dim found As Integer
 		Dim groupName As String
 		Dim j, m, readStatus, count As Integer
-		Dim rowValues(ReportSettings.ActiveSkin) As Object
+		Dim rowValues(ReportSettings.SheetColumnCount) As Object
 
 		' Mode first holds the sheet row count and is cut to the rows actually read at the end.
 		' results is sized for the full count, and read rows are packed into 1..count.

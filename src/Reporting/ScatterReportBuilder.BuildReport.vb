@@ -19,8 +19,8 @@ Namespace Reporting
             Dim plotIndex As Integer = 0
             Call FitArrayHelper.ResetPlots(plotIndex, ScatterPlots)
 
-            ReDim CellValues(ReportSettings.ActiveSkin)
-            ReDim ValueTypes(ReportSettings.ActiveSkin)
+            ReDim CellValues(ReportSettings.SheetColumnCount)
+            ReDim ValueTypes(ReportSettings.SheetColumnCount)
 
             ReDim BetaItems(3)
             ReDim LabelTexts(1)

@@ -209,7 +209,7 @@ Module SeriesSteps
     Sub StoreColumn(ByVal field As Object, ByVal name As String, ByVal values() As Double, ByVal first As Integer, ByVal last As Integer, Optional ByVal position As Integer = 1)
         Dim found As Integer
         Dim columns(0) As Integer
-        SpecParser.ParseIndexList(0, CStr(If(field, "")), ReportSettings.ActiveSkin, found, columns, False, "")
+        SpecParser.ParseIndexList(0, CStr(If(field, "")), ReportSettings.SheetColumnCount, found, columns, False, "")
         If found < position Then Return
         Dim column As Integer = columns(position)
         CellWriter.SetColumnName(column, True, False, name, True)

@@ -83,7 +83,7 @@ Module SpecParser
 				If IsNumeric(ToksS(1)) Then
 					ListTypeNo = CInt(MathHelper.ToDouble(ToksS(1)))
 				Else
-					ListTypeNo = ReportSettings.ActiveSkin
+					ListTypeNo = ReportSettings.SheetColumnCount
 					' The found position is shifted up by one to give the variable number.
 					StringSplitter.FindIndex(ReportSettings.LevelNames, ListTypeNo, UCase(ToksS(1)))
 					ListTypeNo = ListTypeNo + 1
@@ -93,14 +93,14 @@ Module SpecParser
 				If IsNumeric(ToksS(1)) Then
 					ListTypeNo = CInt(MathHelper.ToDouble(ToksS(1)))
 				Else
-					ListTypeNo = ReportSettings.ActiveSkin
+					ListTypeNo = ReportSettings.SheetColumnCount
 					StringSplitter.FindIndex(ReportSettings.LevelNames, ListTypeNo, UCase(ToksS(1)))
 					ListTypeNo = ListTypeNo + 1
 				End If
 				If IsNumeric(ToksS(2)) Then
 					ListType = CInt(MathHelper.ToDouble(ToksS(2)))
 				Else
-					ListType = ReportSettings.ActiveSkin
+					ListType = ReportSettings.SheetColumnCount
 					StringSplitter.FindIndex(ReportSettings.LevelNames, ListType, UCase(ToksS(2)))
 					ListType = ListType + 1
 				End If
@@ -218,16 +218,16 @@ Module SpecParser
 			End If
 			NumVars = 0
 			' This writes the shared setting, so every later caller also sees 256 instead of 0.
-			If ReportSettings.ActiveSkin = 0 Then ReportSettings.ActiveSkin = 256
+			If ReportSettings.SheetColumnCount = 0 Then ReportSettings.SheetColumnCount = 256
 			For I = 1 To NumToks
 				' RefX and Voper are reused for every token. ParseVariableSpec sets VarName on
 				' every call, and sets Reference whenever the line is not empty.
 				ParseVariableSpec(ToksS(I), StL, T, RefX, Voper, Listwise, DefaultReference)
 				If StL > 0 Then
 					' A reversed range such as 5 to 3 is swapped to 3 to 5. A range with either
-					' end outside 1..ActiveSkin is dropped whole, with no error.
+					' end outside 1..SheetColumnCount is dropped whole, with no error.
 					If StL > T Then MathHelper.SwapInts(StL, T)
-					If 0 < StL And T <= ReportSettings.ActiveSkin And StL <= ReportSettings.ActiveSkin And T > 0 Then
+					If 0 < StL And T <= ReportSettings.SheetColumnCount And StL <= ReportSettings.SheetColumnCount And T > 0 Then
 						For j = StL To T
 							NumVars = NumVars + 1
 							' Arrays grow in steps of 100. Index 0 is never used.
@@ -290,7 +290,7 @@ Module SpecParser
 
 		' ReturnOnError is False, so bad names raise instead of returning. The result is 0 only
 		' when nothing was found.
-		Call ParseIndexList(Line, Variable, ReportSettings.ActiveSkin, NumVars, VarNos, False, "")
+		Call ParseIndexList(Line, Variable, ReportSettings.SheetColumnCount, NumVars, VarNos, False, "")
 		If NumVars = 0 Then
 			ReadFirstValue = 0
 		Else
@@ -313,8 +313,8 @@ Module SpecParser
 
 		S = VarList
 		CellWriter.RefreshNames()
-		Dim NewName(ReportSettings.ActiveSkin) As String
-		For J = 1 To ReportSettings.ActiveSkin
+		Dim NewName(ReportSettings.SheetColumnCount) As String
+		For J = 1 To ReportSettings.SheetColumnCount
 			I = ReportSettings.SortOrder(J)
 			If InStr(S, ReportSettings.LevelNames(I)) > 0 Then
 				' Example: the name at index 7 becomes the prefix, then 7, then the suffix.
@@ -322,7 +322,7 @@ Module SpecParser
 				S = Replace(S, ReportSettings.LevelNames(I), NewName(I))
 			End If
 		Next J
-		For N = 1 To ReportSettings.ActiveSkin
+		For N = 1 To ReportSettings.SheetColumnCount
 			M = ReportSettings.SortOrder(N)
 			If InStr(S, NewName(M)) > 0 Then
 				S = Replace(S, NewName(M), ReportSettings.Columns(M))

@@ -17,7 +17,7 @@ Partial Friend NotInheritable Class SpectrumReport
         Dim x As Double
 
         If FactorCount < 5 Then Exit Sub
-        ReDim _values(ReportSettings.ActiveSkin)
+        ReDim _values(ReportSettings.SheetColumnCount)
         ReDim _levels(FactorCount)
         ReDim _indexes(FactorCount + ExtraSteps)
 

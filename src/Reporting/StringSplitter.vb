@@ -323,7 +323,7 @@ Partial Module StringSplitter
     ''' <summary>The first count variable names of the data sheet (all of them when count is 0 or less).</summary>
     Function GetVariableNames(ByVal count As Integer, ByRef names() As String) As Integer
         CellWriter.RefreshNames()
-        Dim n As Integer = If(count > 0, Math.Min(count, ReportSettings.ActiveSkin), ReportSettings.ActiveSkin)
+        Dim n As Integer = If(count > 0, Math.Min(count, ReportSettings.SheetColumnCount), ReportSettings.SheetColumnCount)
         ReDim names(Math.Max(1, n))
         For i As Integer = 1 To n
             names(i) = ReportSettings.Columns(i)
