@@ -376,7 +376,7 @@ Partial Public NotInheritable Class OutputFrm
         newTextForm.CopyFName = FName
         newTextForm.Show()
 
-        textControl1.Save(ReportSettings.dropboxLocation & "\AnimatedImage.tx2", StreamType.InternalFormat, Psav)
+        textControl1.Save(ReportSettings.TempFolder & "\AnimatedImage.tx2", StreamType.InternalFormat, Psav)
         ' FName is opened only after Save, so the file has to exist by then.
         Dim fs As New System.IO.FileStream(FName, IO.FileMode.Open)
         newTextForm.LogoPictureBox.BackgroundImage = Drawing.Image.FromStream(fs)

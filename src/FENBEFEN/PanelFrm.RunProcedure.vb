@@ -56,7 +56,7 @@ Partial Public NotInheritable Class PanelFrm
                 ' Both hosts are marked as having a procedure running. Nothing in this method sets
                 ' either flag back to True.
                 Reporting.ReportSettings.EditorHost.ProcNotRunning = False
-                Reporting.ReportSettings.RegForm.ProcNotRunning = False
+                Reporting.ReportSettings.PrimaryOutputFrm.ProcNotRunning = False
 
                 ' The editor host's output form is configured before any builder is created.
                 Reporting.ReportPrinter.ConfigureOutputForm(Reporting.ReportSettings.EditorHost)

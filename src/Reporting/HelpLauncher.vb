@@ -10,7 +10,7 @@ Friend Module HelpLauncher
 
     Public Sub ShowHelp(ByRef sCmd As String, Optional ByVal iForm As Integer = 0)
 
-        Dim sPath As String = ReportSettings.partialPath & StringTable.GetString(196255)
+        Dim sPath As String = ReportSettings.ProgramDirectory & StringTable.GetString(196255)
         Dim hHtmlHelp As Integer
         Dim sTitle As String = Nothing
         Dim sWindow As String = StringTable.GetString(1352169)

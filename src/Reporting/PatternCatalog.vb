@@ -35,17 +35,17 @@ Module PatternCatalog
 
                 ReportSettings.PageLayout.CurrentPage = ReportSettings.PageLayout.PageLimit + I36
                 Dim Iy, Ix As Integer
-                Iy = ReportSettings.Fyta
-                Ix = ReportSettings.Fyte
-                ' Fyta and Fyte are zero only while the title block is written. The caller's
+                Iy = ReportSettings.ShowFileName
+                Ix = ReportSettings.ShowStatement
+                ' ShowFileName and ShowStatement are zero only while the title block is written. The caller's
                 ' values are restored right after.
-                ReportSettings.Fyta = 0
-                ReportSettings.Fyte = 0
+                ReportSettings.ShowFileName = 0
+                ReportSettings.ShowStatement = 0
 
                 Call ReportPrinter.WriteTitleBlock(chart_he_type)
 
-                ReportSettings.Fyte = Ix
-                ReportSettings.Fyta = Iy
+                ReportSettings.ShowStatement = Ix
+                ReportSettings.ShowFileName = Iy
             End If
 
             ' Formatting is switched on with 1,1 for the header only and off with 0,0 before the
@@ -105,18 +105,18 @@ Module PatternCatalog
                     ' The ruler is set again before every title block, because the title block can
                     ' be written many times in one call.
                     currently_handled_he_table.TitleRuler = graph_type
-                    u0 = ReportSettings.Fyta
-                    u1 = ReportSettings.Fyte
-                    ' Fyta and Fyte are zeroed only when I91 is not 0. They are restored after the
+                    u0 = ReportSettings.ShowFileName
+                    u1 = ReportSettings.ShowStatement
+                    ' ShowFileName and ShowStatement are zeroed only when I91 is not 0. They are restored after the
                     ' title block in either case.
                     If I91 <> 0 Then
-                        ReportSettings.Fyta = 0
-                        ReportSettings.Fyte = 0
+                        ReportSettings.ShowFileName = 0
+                        ReportSettings.ShowStatement = 0
                     End If
 
                     Call ReportPrinter.WriteTitleBlock(currently_handled_he_table)
-                    ReportSettings.Fyta = u0
-                    ReportSettings.Fyte = u1
+                    ReportSettings.ShowFileName = u0
+                    ReportSettings.ShowStatement = u1
                     Call ReportPrinter.ApplyFormatting(currently_handled_he_table, 1, 1)
 
                     ' The caption is set between two blank lines and is left out when M36 is

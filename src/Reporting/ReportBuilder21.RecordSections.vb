@@ -111,9 +111,9 @@ Partial Friend NotInheritable Class ReportBuilder21
             Else
                 RowValues(2) = CStr(_adjustmentRules(RecordIndex).Item) + StringTable.GetString(29085)
             End If
-            RowValues(3) = ValueFormatter.FormatValue(_adjustmentRules(RecordIndex).Input1, ReportSettings.Format6(FirstColumnIndex))
-            RowValues(4) = ValueFormatter.FormatValue(_adjustmentRules(RecordIndex).Input2, ReportSettings.Format6(ValueColumnIndex))
-            RowValues(5) = ValueFormatter.FormatValue(_adjustmentRules(RecordIndex).Input3, ReportSettings.Format6(LabelColumnIndex))
+            RowValues(3) = ValueFormatter.FormatValue(_adjustmentRules(RecordIndex).Input1, ReportSettings.FormatStrings(FirstColumnIndex))
+            RowValues(4) = ValueFormatter.FormatValue(_adjustmentRules(RecordIndex).Input2, ReportSettings.FormatStrings(ValueColumnIndex))
+            RowValues(5) = ValueFormatter.FormatValue(_adjustmentRules(RecordIndex).Input3, ReportSettings.FormatStrings(LabelColumnIndex))
 
 
             ' X is indexed by the record position, so it must line up one-to-one with

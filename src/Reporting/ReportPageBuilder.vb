@@ -226,16 +226,16 @@ LblErreur:
         ReportPrinter.AddSectionEntry(0, 32, SectionCount, ListeType)
         ReportSection.TitleRuler = StyleSlots(2)
 
-        ' Pas and LMC are zeroed only while the title block is written and are then restored.
+        ' ShowFileName and ShowStatement are zeroed only while the title block is written and are then restored.
         ' Later sections depend on the saved values coming back. Keep the save and restore paired
         ' around WriteTitleBlock.
-        SavePas = ReportSettings.Pas
-        SaveLMC = ReportSettings.LMC
-        ReportSettings.Pas = 0
-        ReportSettings.LMC = 0
+        SavePas = ReportSettings.ShowFileName
+        SaveLMC = ReportSettings.ShowStatement
+        ReportSettings.ShowFileName = 0
+        ReportSettings.ShowStatement = 0
         ReportPrinter.WriteTitleBlock(ReportSection)
-        ReportSettings.LMC = SaveLMC
-        ReportSettings.Pas = SavePas
+        ReportSettings.ShowStatement = SaveLMC
+        ReportSettings.ShowFileName = SavePas
 
         ReportPrinter.ApplyTabStops(StyleSlots(1), ReportSection)
         ReportPrinter.ApplyFormatting(ReportSection, 1, 1)
@@ -485,13 +485,13 @@ LblErreur:
         ReportSettings.PageLayout.CurrentPage = 4000
         ' This is the same save, zero and restore sequence around the second title block.
         ' CurrentPage has already been set just above it.
-        SavePas = ReportSettings.Pas
-        SaveLMC = ReportSettings.LMC
-        ReportSettings.Pas = 0
-        ReportSettings.LMC = 0
+        SavePas = ReportSettings.ShowFileName
+        SaveLMC = ReportSettings.ShowStatement
+        ReportSettings.ShowFileName = 0
+        ReportSettings.ShowStatement = 0
         ReportPrinter.WriteTitleBlock(ReportSection)
-        ReportSettings.LMC = SaveLMC
-        ReportSettings.Pas = SavePas
+        ReportSettings.ShowStatement = SaveLMC
+        ReportSettings.ShowFileName = SavePas
 
         ReportPrinter.ApplyFormatting(ReportSection, 1, 1)
         ReportSection.FirstSectionTitle = 1

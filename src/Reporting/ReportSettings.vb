@@ -306,7 +306,6 @@ Module ReportSettings
     End Property
 
     Public ReadOnly ProgramDirectory As String = Application.StartupPath
-    Public ReadOnly partialPath As String = ProgramDirectory
     Public ReadOnly DocumentsDirectory As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
 
     ''' <summary>The user's folder for the program's files (templates, data, outputs).</summary>
@@ -323,7 +322,6 @@ Module ReportSettings
     Public ReadOnly TempDir As String = TempFolder
     Public ReadOnly TempDirectory As String = TempFolder
     Public ReadOnly OutputPath As String = TempFolder
-    Public ReadOnly dropboxLocation As String = TempFolder
     Public ReadOnly TempExtension As String = ".tmp"
 
 #End Region
@@ -462,12 +460,6 @@ Module ReportSettings
 
     ''' <summary>The output gallery, which keeps the saved outputs.</summary>
     Public PrimaryOutputFrm As OutputFrm
-
-    Public ReadOnly Property RegForm As OutputFrm
-        Get
-            Return PrimaryOutputFrm
-        End Get
-    End Property
 
     Public ReadOnly Property OutputHost As OutputFrm
         Get
@@ -632,12 +624,6 @@ Module ReportSettings
         End Get
     End Property
 
-    Public ReadOnly Property Format6 As String()
-        Get
-            Return FormatStrings
-        End Get
-    End Property
-
     Public ReadOnly Property FormatNames As String()
         Get
             Return FormatStrings
@@ -701,41 +687,6 @@ Module ReportSettings
     Public ShowFileName As Integer
     Public ShowStatement As Integer
 
-    Public Property Pas As Integer
-        Get
-            Return ShowFileName
-        End Get
-        Set(ByVal value As Integer)
-            ShowFileName = value
-        End Set
-    End Property
-
-    Public Property Fyta As Integer
-        Get
-            Return ShowFileName
-        End Get
-        Set(ByVal value As Integer)
-            ShowFileName = value
-        End Set
-    End Property
-
-    Public Property LMC As Integer
-        Get
-            Return ShowStatement
-        End Get
-        Set(ByVal value As Integer)
-            ShowStatement = value
-        End Set
-    End Property
-
-    Public Property Fyte As Integer
-        Get
-            Return ShowStatement
-        End Get
-        Set(ByVal value As Integer)
-            ShowStatement = value
-        End Set
-    End Property
     Public ShowTitles As Integer = 1
     Public ShowTitle As Boolean = True
     Public PrintTitle As Integer = 1
