@@ -112,7 +112,7 @@ Partial Public NotInheritable Class CircularCorr
 					_rosePlotFileNames(_metaCount) = FileHelper.BuildFileName(StringTable.GetString(377362), StringTable.GetString(566434))
 					SpInParms.MetaFileName = _rosePlotFileNames(_metaCount)
 					
-					SpInParms.EditInteractive = CInt(_inputLists(_inputGroupIndex).Vector(0))
+					SpInParms.EditInteractive = CInt(_inputLists(_inputGroupIndex).Values(0))
 					SpInParms.Formtype = Enums._FormType.RosePlotFrm
 					' The editing dialog appears only when the interactive flag is nonzero and the
 					' run is not in batch mode.
@@ -120,20 +120,20 @@ Partial Public NotInheritable Class CircularCorr
 						With Reporting.AppContext.ActiveDocument.GetRosePlotForm()
 							.RosePlotIn1.SPL = SpInParms.Clone
 							.RosePlotIn1.SPL.GraphicsInitType = 2
-							.RosePlotIn1.InString = CStr(_inputLists(_inputIndex).Vector(0))
+							.RosePlotIn1.InString = CStr(_inputLists(_inputIndex).Values(0))
 							.RosePlotIn1.XYData = PloyMainY.Clone
 							Dim DialogAnswer As System.Windows.Forms.DialogResult = Reporting.AppContext.ActiveDocument.GetRosePlotForm().ShowDialog()
 							' A cancelled dialog leaves the stored settings string unchanged;
 							' otherwise the edited string is written back and used for the plot
 							' below.
 							If Not Reporting.AppContext.ActiveDocument.GetRosePlotForm().Cancelled Then
-								_inputLists(_inputIndex).Vector(0) = .RosePlotIn1.InString
+								_inputLists(_inputIndex).Values(0) = .RosePlotIn1.InString
 							End If
 							Reporting.AppContext.ActiveDocument.GetRosePlotForm().Dispose()
 						End With
 					End If
 					
-					LaunchRosePlot(SpInParms, PloyMainY, _inputLists(_inputIndex).Vector(0))
+					LaunchRosePlot(SpInParms, PloyMainY, _inputLists(_inputIndex).Values(0))
 					
 				End If
 			End If

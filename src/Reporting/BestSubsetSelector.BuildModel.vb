@@ -15,15 +15,15 @@ Partial Friend NotInheritable Class BestSubsetSelector
         ' show the fatal error and resume at PROC_EXIT.
         On Error GoTo PROC_ERR
 
-        Data.ReportData.Intercept = Math.Abs(LayerItems(126).Mat(0))
+        Data.ReportData.Intercept = Math.Abs(LayerItems(126).Values(0))
         ' NoInt is the complement of the intercept flag: Intercept 1 gives NoInt 0, and Intercept
         ' 0 gives NoInt 1.
         Data.ReportData.NoInt = Math.Abs(1 - Data.ReportData.Intercept)
-        Data.ModelID = CInt(MathHelper.ReadDouble(LayerItems(26).Mat(0)))
+        Data.ModelID = CInt(MathHelper.ReadDouble(LayerItems(26).Values(0)))
 
         ' NPred 0 suppresses the summary and detail sections and enables the default and extended
         ' summaries further down.
-        Select Case LayerItems(4).Mat(0)
+        Select Case LayerItems(4).Values(0)
             Case 1
                 Data.NPred = 1
                 Data.modelSubtype = 1
@@ -41,16 +41,16 @@ Partial Friend NotInheritable Class BestSubsetSelector
                 Data.modelSubtype = 0
         End Select
 
-        Data.DepVar = CInt(MathHelper.ReadDouble(LayerItems(125).Mat(0)))
-        Data.YCol = CInt(MathHelper.ReadDouble(LayerItems(7).Mat(0)))
-        MathHelper.ParseNumber(LayerItems(169).Mat(0), Data.Prob, RightMargin)
-        MathHelper.ParseNumber(LayerItems(19).Mat(0), Data.ConstVar, RightMargin)
+        Data.DepVar = CInt(MathHelper.ReadDouble(LayerItems(125).Values(0)))
+        Data.YCol = CInt(MathHelper.ReadDouble(LayerItems(7).Values(0)))
+        MathHelper.ParseNumber(LayerItems(169).Values(0), Data.Prob, RightMargin)
+        MathHelper.ParseNumber(LayerItems(19).Values(0), Data.ConstVar, RightMargin)
         ' The two-sided critical value, taken as the absolute value of the lower tail quantile.
         ' ConstVar 0.05 gives about 1.96.
         Data.X2Const = Math.Abs(NormalDistribution.ComputeNormalQuantile(Data.ConstVar / 2))
         ' ConstVar 0.05 gives a level of 95.
         Data.ConstLev = Format(100 * (1 - Data.ConstVar), StringTable.GetString(896495))
-        DefaultIndex = CInt(LayerItems(11).Mat(0))
+        DefaultIndex = CInt(LayerItems(11).Values(0))
         ' Option 11 equal to 1 selects level 0, and any other value selects level 2.
         If DefaultIndex = 1 Then
             DefaultIndex = 0
@@ -58,45 +58,45 @@ Partial Friend NotInheritable Class BestSubsetSelector
             DefaultIndex = 2
         End If
         With Me
-            .NoteText = ValueFormatter.GetFormat(LayerItems(27).Mat(0), DefaultIndex)
-            .InputFilePath = ValueFormatter.GetFormat(LayerItems(28).Mat(0), DefaultIndex)
-            .ExportFileName = ValueFormatter.GetFormat(LayerItems(29).Mat(0), DefaultIndex)
-            .ErrorMessage = ValueFormatter.GetFormat(LayerItems(30).Mat(0), DefaultIndex)
-            .LabelX = ValueFormatter.GetFormat(LayerItems(31).Mat(0), DefaultIndex)
-            .LabelY = ValueFormatter.GetFormat(LayerItems(32).Mat(0), DefaultIndex)
-            .OutputFilePath = ValueFormatter.GetFormat(LayerItems(44).Mat(0), DefaultIndex)
+            .NoteText = ValueFormatter.GetFormat(LayerItems(27).Values(0), DefaultIndex)
+            .InputFilePath = ValueFormatter.GetFormat(LayerItems(28).Values(0), DefaultIndex)
+            .ExportFileName = ValueFormatter.GetFormat(LayerItems(29).Values(0), DefaultIndex)
+            .ErrorMessage = ValueFormatter.GetFormat(LayerItems(30).Values(0), DefaultIndex)
+            .LabelX = ValueFormatter.GetFormat(LayerItems(31).Values(0), DefaultIndex)
+            .LabelY = ValueFormatter.GetFormat(LayerItems(32).Values(0), DefaultIndex)
+            .OutputFilePath = ValueFormatter.GetFormat(LayerItems(44).Values(0), DefaultIndex)
         End With
 
-        HeaderCount = CInt(LayerItems(9).Mat(0))
-        Turns = CInt(LayerItems(10).Mat(0))
-        Level = CInt(LayerItems(4).Mat(0))
+        HeaderCount = CInt(LayerItems(9).Values(0))
+        Turns = CInt(LayerItems(10).Values(0))
+        Level = CInt(LayerItems(4).Values(0))
 
-        ReferenceIndex = CInt(MathHelper.ReadDouble(LayerItems(7).Mat(0)))
-        CellWriter.ReadVariables(LayerItems(3).Mat(0), 0, 0, Data.NXVars, BlockFactors)
-        Seed = CInt(LayerItems(189).Mat(0))
-        RunNumber = CInt(LayerItems(190).Mat(0))
-        SpecParser.BuildFactors(LayerItems(21).Mat(0), Seed, RunNumber, Data.NumX2Vars, FactorTypes)
+        ReferenceIndex = CInt(MathHelper.ReadDouble(LayerItems(7).Values(0)))
+        CellWriter.ReadVariables(LayerItems(3).Values(0), 0, 0, Data.NXVars, BlockFactors)
+        Seed = CInt(LayerItems(189).Values(0))
+        RunNumber = CInt(LayerItems(190).Values(0))
+        SpecParser.BuildFactors(LayerItems(21).Values(0), Seed, RunNumber, Data.NumX2Vars, FactorTypes)
         Data.ReportData.NumXVars = Data.NXVars + Data.NumX2Vars
         ' At least one predictor, X or X2, is required.
         If Data.ReportData.NumXVars < 1 Then
             Data.ErrorMessage = StringTable.GetString(831706)
             GoTo ERRS
         End If
-        Seed = CInt(LayerItems(195).Mat(0))
-        SpecParser.BuildFactors(LayerItems(1).Mat(0), Seed, 0, Capacity, NestedFactors)
+        Seed = CInt(LayerItems(195).Values(0))
+        SpecParser.BuildFactors(LayerItems(1).Values(0), Seed, 0, Capacity, NestedFactors)
         ' Exactly one response factor is required; zero or several both stop here. Seed is
         ' overwritten from item 195 and no run number is passed.
         If Capacity <> 1 Then
             Data.ErrorMessage = StringTable.GetString(1113878)
             GoTo ERRS
         End If
-        CellWriter.ReadVariables(LayerItems(2).Mat(0), 0, 0, Data.NEffectTypes, Factors)
+        CellWriter.ReadVariables(LayerItems(2).Values(0), 0, 0, Data.NEffectTypes, Factors)
         ' Only the first effect factor is kept, so the count is clamped to 1.
         If Data.NEffectTypes > 0 Then
             Data.NEffectTypes = 1
             Me.ReportTitle = ColumnWriter.FormatFactor(Factors(1), HeaderCount, 0)
         End If
-        CellWriter.ReadVariables(LayerItems(6).Mat(0), 0, 0, Data.NDMCodes, TreatmentFactors)
+        CellWriter.ReadVariables(LayerItems(6).Values(0), 0, 0, Data.NDMCodes, TreatmentFactors)
         ' Only the first DM factor is kept, so the count is clamped to 1.
         If Data.NDMCodes > 0 Then
             Data.NDMCodes = 1
@@ -170,15 +170,15 @@ Partial Friend NotInheritable Class BestSubsetSelector
                 IterationLimit = Data.ReportData.Vars(Width).Var.VarNo
             End If
         Next Width
-        Data.ReportData.MaxOrder = CInt(LayerItems(22).Mat(0))
+        Data.ReportData.MaxOrder = CInt(LayerItems(22).Values(0))
         ' Orders 0 to 4 take their coefficients from GetCoeff. Any other value means a user model
         ' string from item 23, with its order read from item 24.
         Select Case Data.ReportData.MaxOrder
             Case 0, 1, 2, 3, 4
                 ModelInitializer.BuildDefaultModel(Data.ReportData)
             Case Else
-                Data.ReportData.InModel = CStr(LayerItems(23).Mat(0))
-                Data.ReportData.MaxOrder = CInt(MathHelper.ReadDouble(LayerItems(24).Mat(0)))
+                Data.ReportData.InModel = CStr(LayerItems(23).Values(0))
+                Data.ReportData.MaxOrder = CInt(MathHelper.ReadDouble(LayerItems(24).Values(0)))
         End Select
         LogLinearModelHelpers.ExpandModelString(Data.ReportData)
         ' Any error from the model expansion aborts before output.
@@ -189,17 +189,17 @@ Partial Friend NotInheritable Class BestSubsetSelector
         ' When option 25 is set, the model is only expanded. The expanded string is written back
         ' into item 23 and printed, and the method leaves before any estimation. This exit skips
         ' PROC_EXIT, so the cursor is restored here and the page display is not refreshed.
-        If LayerItems(25).Mat(0) = 1 Then
-            LayerItems(23).Mat(0) = Data.ReportData.OutModel
+        If LayerItems(25).Values(0) = 1 Then
+            LayerItems(23).Values(0) = Data.ReportData.OutModel
             TableBuilder.SetPanelText(23, Data.ReportData.OutModel, ParentPanel)
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             Exit Sub
         End If
-        Category = CInt(LayerItems(12).Mat(0))
-        SectionCount = CInt(LayerItems(20).Mat(0))
+        Category = CInt(LayerItems(12).Values(0))
+        SectionCount = CInt(LayerItems(20).Values(0))
         ' The same four options later trigger WriteAllSections, DoStandardErrors,
         ' DoStandardVariances and DoLSiRvsDF, so the flag is set before estimation runs.
-        If LayerItems(5).Mat(0) = 1 Or LayerItems(128).Mat(0) = 1 Or LayerItems(138).Mat(0) = 1 Or LayerItems(139).Mat(0) = 1 Then
+        If LayerItems(5).Values(0) = 1 Or LayerItems(128).Values(0) = 1 Or LayerItems(138).Values(0) = 1 Or LayerItems(139).Values(0) = 1 Then
             Data.ModelTUCode = 1
         Else
             Data.ModelTUCode = 0
@@ -207,7 +207,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
         ' Sections may raise Multiplier, and the ruler settings are resolved only when it ends
         ' above 0.
         Multiplier = 0
-        If LayerItems(43).Mat(0) = 1 Then
+        If LayerItems(43).Values(0) = 1 Then
             Data.EMSMeans = 1
         Else
             Data.EMSMeans = 0
@@ -215,7 +215,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
         Data.NActiveXs = 0
         ReportPrinter.ResetDocument(Report)
         ' StyleIndex is 1 when either summary option 38 or 168 is on.
-        If (LayerItems(38).Mat(0) = 0 And LayerItems(168).Mat(0) = 0) Then
+        If (LayerItems(38).Values(0) = 0 And LayerItems(168).Values(0) = 0) Then
             StyleIndex = 0
         Else
             StyleIndex = 1
@@ -229,44 +229,44 @@ Partial Friend NotInheritable Class BestSubsetSelector
         If Len(Data.ErrorMessage) > 0 Then GoTo ERRS
         FillLabel()
 
-        If LayerItems(36).Mat(0) = 1 Then FillMainTable()
-        If LayerItems(37).Mat(0) = 1 Then FillSecondaryReport()
+        If LayerItems(36).Values(0) = 1 Then FillMainTable()
+        If LayerItems(37).Values(0) = 1 Then FillSecondaryReport()
 
-        If LayerItems(12).Mat(0) = 1 And Data.NPred <> 0 Then WriteSummarySection()
-        If LayerItems(127).Mat(0) = 1 And Data.NPred <> 0 Then WriteDetailSection()
-        If LayerItems(33).Mat(0) = 1 Then
+        If LayerItems(12).Values(0) = 1 And Data.NPred <> 0 Then WriteSummarySection()
+        If LayerItems(127).Values(0) = 1 And Data.NPred <> 0 Then WriteDetailSection()
+        If LayerItems(33).Values(0) = 1 Then
             Data.ModelType = 1
             PrintModelStep()
         End If
-        If LayerItems(34).Mat(0) = 1 Then
+        If LayerItems(34).Values(0) = 1 Then
             Data.ModelType = 2
             PrintModelStep()
         End If
-        If LayerItems(35).Mat(0) = 1 Then
+        If LayerItems(35).Values(0) = 1 Then
             Data.ModelType = 3
             PrintModelStep()
         End If
-        If LayerItems(188).Mat(0) = 1 Then BuildFullReport()
+        If LayerItems(188).Values(0) = 1 Then BuildFullReport()
         ' The default and extended summaries apply only when there are no predictors.
         If Data.NPred = 0 Then
-            If LayerItems(38).Mat(0) = 1 Then WriteDefaultSummary()
-            If LayerItems(168).Mat(0) = 1 Then WriteExtendedSummary()
+            If LayerItems(38).Values(0) = 1 Then WriteDefaultSummary()
+            If LayerItems(168).Values(0) = 1 Then WriteExtendedSummary()
         End If
-        If LayerItems(20).Mat(0) = 1 Then
+        If LayerItems(20).Values(0) = 1 Then
             Data.ModelType = 1
             BuildMatrixTable()
         End If
         ' The second matrix table needs a DM variable, so it runs only when ResVar is set.
-        If LayerItems(166).Mat(0) = 1 And Data.ResVar > 0 Then
+        If LayerItems(166).Values(0) = 1 And Data.ResVar > 0 Then
             Data.ModelType = 2
             BuildMatrixTable()
         End If
-        If LayerItems(5).Mat(0) = 1 Then WriteAllSections()
+        If LayerItems(5).Values(0) = 1 Then WriteAllSections()
         WriteModelSheet()
 
         ' ModelType is shared state read by the called routine, so it must be set before each
         ' call. Choice 4 runs both type 2 and type 3.
-        Select Case LayerItems(13).Mat(0)
+        Select Case LayerItems(13).Values(0)
             Case 1
                 Data.ModelType = 1
                 RunDiagnostics()
@@ -283,7 +283,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
                 RunDiagnostics()
         End Select
 
-        Select Case LayerItems(39).Mat(0)
+        Select Case LayerItems(39).Values(0)
             Case 1
                 Data.ModelType = 4
                 BuildFiveRowBlocks()
@@ -299,7 +299,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
                 Data.ModelType = 6
                 BuildFiveRowBlocks()
         End Select
-        Select Case LayerItems(167).Mat(0)
+        Select Case LayerItems(167).Values(0)
             Case 1
                 Data.ModelType = 14
                 BuildFiveRowBlocks()
@@ -315,26 +315,26 @@ Partial Friend NotInheritable Class BestSubsetSelector
                 Data.ModelType = 16
                 BuildFiveRowBlocks()
         End Select
-        If LayerItems(42).Mat(0) = 1 Then
+        If LayerItems(42).Values(0) = 1 Then
             Data.ModelType = 7
             RunDiagnostics()
         End If
-        If LayerItems(43).Mat(0) = 1 Then
+        If LayerItems(43).Values(0) = 1 Then
             Data.ModelType = 8
             ProcessThreeRowBlocks()
         End If
-        If LayerItems(45).Mat(0) = 1 Then
+        If LayerItems(45).Values(0) = 1 Then
             Data.ModelType = 9
             ProcessRowsExceptFixed()
         End If
-        If LayerItems(46).Mat(0) = 1 Then
+        If LayerItems(46).Values(0) = 1 Then
             Data.ModelType = 10
             ProcessRowsExceptFixed()
         End If
         ' Multiplier is reset again here, so only the sections below decide whether the ruler
         ' settings are resolved at the end.
         Multiplier = 0
-        If LayerItems(50).Mat(0) = 1 Then
+        If LayerItems(50).Values(0) = 1 Then
             ' With an intercept in the model, active index 1 is the intercept and gets no plot.
             For Height = 1 To SubModel.NumActiveXs
                 Data.ActV = SubModel.IXD(Height)
@@ -344,7 +344,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
                 End If
             Next Height
         End If
-        If LayerItems(47).Mat(0) = 1 Then
+        If LayerItems(47).Values(0) = 1 Then
             NoteWriter.AppendText(ParentPanel.RichTextBox_Notes, StringTable.GetString(1108240))
             Data.ModelType = 0
             For Height = 1 To SubModel.NumActiveXs
@@ -355,7 +355,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
                 End If
             Next Height
         End If
-        If LayerItems(51).Mat(0) = 1 Then
+        If LayerItems(51).Values(0) = 1 Then
             NoteWriter.AppendText(ParentPanel.RichTextBox_Notes, StringTable.GetString(1108293))
             Data.ModelType = 1
             For Height = 1 To SubModel.NumActiveXs
@@ -366,7 +366,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
                 End If
             Next Height
         End If
-        If LayerItems(52).Mat(0) = 1 Then
+        If LayerItems(52).Values(0) = 1 Then
             Data.ModelType = 2
             NoteWriter.AppendText(ParentPanel.RichTextBox_Notes, StringTable.GetString(1108364))
             For Height = 1 To SubModel.NumActiveXs
@@ -378,9 +378,9 @@ Partial Friend NotInheritable Class BestSubsetSelector
             Next Height
         End If
 
-        If LayerItems(128).Mat(0) = 1 Then DoStandardErrors()
-        If LayerItems(138).Mat(0) = 1 Then DoStandardVariances()
-        If LayerItems(139).Mat(0) = 1 Then DoLSiRvsDF()
+        If LayerItems(128).Values(0) = 1 Then DoStandardErrors()
+        If LayerItems(138).Values(0) = 1 Then DoStandardVariances()
+        If LayerItems(139).Values(0) = 1 Then DoLSiRvsDF()
         If Multiplier > 0 Then
             Report.FirstSectionTitle = 1
             ReportPrinter.ResolveSettings(Multiplier, LineNames(19), 19, 19, 3, Headers, SectionCount2, LineNames, Rulers, Sections, Report)

@@ -35,14 +35,14 @@ Namespace Reporting
                     AppContext.ActiveDocument.GetBoxPlotForm().ProcDataInputType = Temp.SPL.ProcDataInputType
                     AppContext.ActiveDocument.GetBoxPlotForm().FormType = Temp.SPL.Formtype
                     BoxPlotForm.Temp.SPL = CType(Temp.SPL.Clone(), ScatterPlots.SpInParmsType)
-                    BoxPlotForm.Temp.InString = CStr(Data.Cmd(0))
+                    BoxPlotForm.Temp.InString = CStr(Data.Values(0))
                     BoxPlotForm.Temp.XYData = CType(Temp.XYData.Clone(), ScatterPlots.PlotArrayType())
                     Dim DialogResult As System.Windows.Forms.DialogResult = AppContext.ActiveDocument.GetBoxPlotForm().ShowDialog()
                     ' The command string is replaced only when the dialog was not canceled.
                     ' Otherwise the saved command from the control file is still used by
                     ' PreparePlot below.
                     If Not AppContext.ActiveDocument.GetBoxPlotForm().Canceled Then
-                        Data.Cmd(0) = BoxPlotForm.Temp.InString
+                        Data.Values(0) = BoxPlotForm.Temp.InString
                     End If
                     ' The form is disposed after every dialog run.
                     AppContext.ActiveDocument.GetBoxPlotForm().Dispose()
@@ -51,7 +51,7 @@ Namespace Reporting
                 ' A new worker is created for each plot and passed to DrawBoxPlot.
                 BW = New System.ComponentModel.BackgroundWorker
 
-                BoxPlot.PreparePlot(Temp.SPL.Formtype, Temp.SPL.ProcDataInputType, CStr(Data.Cmd(0)))
+                BoxPlot.PreparePlot(Temp.SPL.Formtype, Temp.SPL.ProcDataInputType, CStr(Data.Values(0)))
                 Call DrawBoxPlot(Temp, BoxPlot, BW)
             End If
 

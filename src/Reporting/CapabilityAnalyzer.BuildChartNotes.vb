@@ -22,7 +22,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 				Iteration = 2
 				ChartTextY = ""
 				'If the specification limits are not all missing, then show them on the graph
-				If ColumnSpecs(203).QCListsData(0) <> 0 Then
+				If ColumnSpecs(203).Values(0) <> 0 Then
 					If _chartParams.LowerSpecFlag Then
 						ChartTextY = ChartTextY & StringTable.GetString(50054) & _chartParams.LowerSpec.ToString
 					End If
@@ -54,7 +54,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 						' and the count is passed separately.
 						ReDim Preserve ChartY(ChartNDX)
 
-						PlotRenderer.CreateHistogram(ChartTextY, ColumnSpecs(20).QCListsData(0), ColumnSpecs(21).QCListsData(0), ColumnSpecs(20).YVars, Breaks(2), ColumnLabels, ChartNDX, ChartY, StringTable.GetString(39112), StringTable.GetString(199037), _panel)
+						PlotRenderer.CreateHistogram(ChartTextY, ColumnSpecs(20).Values(0), ColumnSpecs(21).Values(0), ColumnSpecs(20).YVars, Breaks(2), ColumnLabels, ChartNDX, ChartY, StringTable.GetString(39112), StringTable.GetString(199037), _panel)
 					Case Else
 						'Multiple qc lists or segments
 						For Columns = 1 To _chartParams.CalcRows.NumSegments
@@ -88,7 +88,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 							' requested with a count of zero.
 							ReDim Preserve TempY(YIndex)
 
-							PlotRenderer.CreateHistogram(ChartTextY, ColumnSpecs(20).QCListsData(0), ColumnSpecs(21).QCListsData(0), ColumnSpecs(20).YVars, Breaks(2), ColumnLabels, YIndex, TempY, StringTable.GetString(39112) & Name, StringTable.GetString(199037), _panel)
+							PlotRenderer.CreateHistogram(ChartTextY, ColumnSpecs(20).Values(0), ColumnSpecs(21).Values(0), ColumnSpecs(20).YVars, Breaks(2), ColumnLabels, YIndex, TempY, StringTable.GetString(39112) & Name, StringTable.GetString(199037), _panel)
 
 						Next
 				End Select

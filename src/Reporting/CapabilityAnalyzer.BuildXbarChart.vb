@@ -33,40 +33,40 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 		ValueTools.LoadHeaders(ProcId, Headers)
 
 		' A value of 1 in cell 15 forces RangeChart to 1, whatever cell 14 holds.
-		If ColumnSpecs(15).ColAssign(0) = 1 Then
+		If ColumnSpecs(15).Values(0) = 1 Then
 			_chartParams.RangeChart = 1
 		Else
-			_chartParams.RangeChart = CInt(ColumnSpecs(14).ColAssign(0))
+			_chartParams.RangeChart = CInt(ColumnSpecs(14).Values(0))
 		End If
 
-		_chartParams.showCusum = CInt(ColumnSpecs(54).ColAssign(0))
-		_chartParams.CusumH = MathHelper.ReadDouble(ColumnSpecs(121).ColAssign(0))
-		_chartParams.CuSumK = MathHelper.ReadDouble(ColumnSpecs(122).ColAssign(0))
-		_chartParams.CalcRows.rowList = CStr(ColumnSpecs(166).ColAssign(0))
-		_chartParams.CuSumRestart = CInt(MathHelper.ReadDouble(ColumnSpecs(123).ColAssign(0)))
-		_chartParams.CuSumStart = CInt(MathHelper.ReadDouble(ColumnSpecs(251).ColAssign(0)))
-		_chartParams.ShowLowerLimit = CInt(ColumnSpecs(165).ColAssign(0))
-		_chartParams.shownormal = CInt(ColumnSpecs(125).ColAssign(0))
-		_chartParams.normalcount = CInt(MathHelper.ReadDouble(ColumnSpecs(126).ColAssign(0)))
-		_chartParams.showHistoSpecs = CInt(ColumnSpecs(203).ColAssign(0))
+		_chartParams.showCusum = CInt(ColumnSpecs(54).Values(0))
+		_chartParams.CusumH = MathHelper.ReadDouble(ColumnSpecs(121).Values(0))
+		_chartParams.CuSumK = MathHelper.ReadDouble(ColumnSpecs(122).Values(0))
+		_chartParams.CalcRows.rowList = CStr(ColumnSpecs(166).Values(0))
+		_chartParams.CuSumRestart = CInt(MathHelper.ReadDouble(ColumnSpecs(123).Values(0)))
+		_chartParams.CuSumStart = CInt(MathHelper.ReadDouble(ColumnSpecs(251).Values(0)))
+		_chartParams.ShowLowerLimit = CInt(ColumnSpecs(165).Values(0))
+		_chartParams.shownormal = CInt(ColumnSpecs(125).Values(0))
+		_chartParams.normalcount = CInt(MathHelper.ReadDouble(ColumnSpecs(126).Values(0)))
+		_chartParams.showHistoSpecs = CInt(ColumnSpecs(203).Values(0))
 
 		'DEFAULT ROW SPECIFICATIONS
-		_chartParams.CalcRows.Method = CInt(ColumnSpecs(4).ColAssign(0))
-		_chartParams.CalcRows.FirstRow = CInt(MathHelper.ReadDouble(ColumnSpecs(5).ColAssign(0)))
-		_chartParams.CalcRows.LastRow = CInt(MathHelper.ReadDouble(ColumnSpecs(6).ColAssign(0)))
-		_chartParams.CalcRows.N = CInt(MathHelper.ReadDouble(ColumnSpecs(163).ColAssign(0)))
-		_chartParams.ChartRows.Method = CInt(ColumnSpecs(4).ColAssign(0))
-		_chartParams.ChartRows.FirstRow = CInt(MathHelper.ReadDouble(ColumnSpecs(5).ColAssign(0)))
-		_chartParams.ChartRows.LastRow = CInt(MathHelper.ReadDouble(ColumnSpecs(6).ColAssign(0)))
-		_chartParams.ChartRows.N = CInt(MathHelper.ReadDouble(ColumnSpecs(163).ColAssign(0)))
+		_chartParams.CalcRows.Method = CInt(ColumnSpecs(4).Values(0))
+		_chartParams.CalcRows.FirstRow = CInt(MathHelper.ReadDouble(ColumnSpecs(5).Values(0)))
+		_chartParams.CalcRows.LastRow = CInt(MathHelper.ReadDouble(ColumnSpecs(6).Values(0)))
+		_chartParams.CalcRows.N = CInt(MathHelper.ReadDouble(ColumnSpecs(163).Values(0)))
+		_chartParams.ChartRows.Method = CInt(ColumnSpecs(4).Values(0))
+		_chartParams.ChartRows.FirstRow = CInt(MathHelper.ReadDouble(ColumnSpecs(5).Values(0)))
+		_chartParams.ChartRows.LastRow = CInt(MathHelper.ReadDouble(ColumnSpecs(6).Values(0)))
+		_chartParams.ChartRows.N = CInt(MathHelper.ReadDouble(ColumnSpecs(163).Values(0)))
 
-		_chartParams.ReportSubTitle = CStr(ColumnSpecs(42).ColAssign(0))
-		_chartParams.PlotSubtitle = CStr(ColumnSpecs(43).ColAssign(0))
+		_chartParams.ReportSubTitle = CStr(ColumnSpecs(42).Values(0))
+		_chartParams.PlotSubtitle = CStr(ColumnSpecs(43).Values(0))
 
 		Label = ""
 		Counter = CellWriter.GetCount()
 
-		Threads = CInt(ColumnSpecs(207).ColAssign(0))
+		Threads = CInt(ColumnSpecs(207).Values(0))
 		' Threads 2 is the response/subgroup form. It also forces SubgroupType 1 and SubgroupSize
 		' 1 below. Any other value is copied into InputType as is.
 		If Threads = 2 Then
@@ -82,10 +82,10 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 
 		Summary = ""
 		If _chartParams.InputType = 0 Then
-			_chartParams.RespVar = SpecParser.ReadFirstValue(0, ColumnSpecs(208).ColAssign(0))
+			_chartParams.RespVar = SpecParser.ReadFirstValue(0, ColumnSpecs(208).Values(0))
 
 			ReDim FactorSet2(1)
-			Call CellWriter.ReadVariables(ColumnSpecs(208).ColAssign(0), 0, 0, Block, FactorSet2)
+			Call CellWriter.ReadVariables(ColumnSpecs(208).Values(0), 0, 0, Block, FactorSet2)
 			'if zero is returned, then there are no response variables selected
 			Version = 0
 			' When no variable is selected, RespVar keeps the value from ReadFirstValue and
@@ -101,15 +101,15 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 				'response subgroup form
 				_chartParams.SubgroupType = 1
 			Else
-				_chartParams.SubgroupType = CInt(ColumnSpecs(225).ColAssign(0))
+				_chartParams.SubgroupType = CInt(ColumnSpecs(225).Values(0))
 			End If
 			' SubgroupType 0 takes subgroups from a column; any other value uses a fixed subgroup
 			' size.
 			If _chartParams.SubgroupType = 0 Then
-				_chartParams.SubgroupVar = SpecParser.ReadFirstValue(0, ColumnSpecs(209).ColAssign(0))
+				_chartParams.SubgroupVar = SpecParser.ReadFirstValue(0, ColumnSpecs(209).Values(0))
 
 				ReDim FactorSet3(1)
-				Call CellWriter.ReadVariables(ColumnSpecs(209).ColAssign(0), 0, 0, Section, FactorSet3)
+				Call CellWriter.ReadVariables(ColumnSpecs(209).Values(0), 0, 0, Section, FactorSet3)
 				Status = 0
 				If Section > 0 Then
 					_chartParams.SubgroupVar = FactorSet3(1).Var.VarNo
@@ -121,20 +121,20 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 				If Threads = 2 Then
 					_chartParams.SubgroupSize = 1
 				Else
-					_chartParams.SubgroupSize = CInt(ColumnSpecs(211).ColAssign(0))
+					_chartParams.SubgroupSize = CInt(ColumnSpecs(211).Values(0))
 				End If
 			End If
 		End If
 
 		_chartParams.StageType = 0
-		_chartParams.StagesSpecType = CInt(ColumnSpecs(240).ColAssign(0))
+		_chartParams.StagesSpecType = CInt(ColumnSpecs(240).Values(0))
 
 		If _chartParams.StageType = 0 Then
 			If _chartParams.CalcRows.Method = 4 Then
-				_chartParams.KeepRowsCalcOneVar = SpecParser.ReadFirstValue(0, ColumnSpecs(217).ColAssign(0))
+				_chartParams.KeepRowsCalcOneVar = SpecParser.ReadFirstValue(0, ColumnSpecs(217).Values(0))
 
 				ReDim FactorSet7(1)
-				Call CellWriter.ReadVariables(ColumnSpecs(217).ColAssign(0), 0, 0, Tier, FactorSet7)
+				Call CellWriter.ReadVariables(ColumnSpecs(217).Values(0), 0, 0, Tier, FactorSet7)
 				Group = 0
 				If Tier > 0 Then
 					_chartParams.KeepRowsCalcOneVar = FactorSet7(1).Var.VarNo
@@ -142,13 +142,13 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 					_chartParams.KeepRowsCalcOneVarDataType = FactorSet7(1).Var.DataType
 					Group = CellWriter.CountObservations(_chartParams.KeepRowsCalcOneVar, Counter)
 				End If
-				_chartParams.KeepRowsCalcOneVal = CStr(ColumnSpecs(218).ColAssign(0))
+				_chartParams.KeepRowsCalcOneVal = CStr(ColumnSpecs(218).Values(0))
 			End If
 			If _chartParams.CalcRows.Method = 5 Then
-				_chartParams.RemoveRowsCalcOneVar = SpecParser.ReadFirstValue(0, ColumnSpecs(219).ColAssign(0))
+				_chartParams.RemoveRowsCalcOneVar = SpecParser.ReadFirstValue(0, ColumnSpecs(219).Values(0))
 
 				ReDim FactorSet8(1)
-				Call CellWriter.ReadVariables(ColumnSpecs(219).ColAssign(0), 0, 0, Grade, FactorSet8)
+				Call CellWriter.ReadVariables(ColumnSpecs(219).Values(0), 0, 0, Grade, FactorSet8)
 				Batch = 0
 				If Grade > 0 Then
 					_chartParams.RemoveRowsCalcOneVar = FactorSet8(1).Var.VarNo
@@ -156,7 +156,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 					_chartParams.RemoveRowsCalcOneVarDataType = FactorSet8(1).Var.DataType
 					Batch = CellWriter.CountObservations(_chartParams.RemoveRowsCalcOneVar, Counter)
 				End If
-				_chartParams.RemoveRowsCalcOneVal = CStr(ColumnSpecs(220).ColAssign(0))
+				_chartParams.RemoveRowsCalcOneVal = CStr(ColumnSpecs(220).Values(0))
 			End If
 			' For multi-column input, only methods 4 and 5 produce a title. Methods 0 to 3 leave
 			' Label empty.
@@ -164,35 +164,35 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 				Select Case _chartParams.CalcRows.Method
 					Case 0, 1, 2, 3
 					Case 4
-						Label = StringTable.GetString(920577) & ColumnSpecs(217).ColAssign(0) & StringTable.GetString(920592) & ColumnSpecs(218).ColAssign(0)
+						Label = StringTable.GetString(920577) & ColumnSpecs(217).Values(0) & StringTable.GetString(920592) & ColumnSpecs(218).Values(0)
 					Case 5
-						Label = StringTable.GetString(920577) & ColumnSpecs(219).ColAssign(0) & StringTable.GetString(920609) & ColumnSpecs(220).ColAssign(0)
+						Label = StringTable.GetString(920577) & ColumnSpecs(219).Values(0) & StringTable.GetString(920609) & ColumnSpecs(220).Values(0)
 				End Select
 			Else
 				Select Case _chartParams.CalcRows.Method
 					Case 0
 						Label = StringTable.GetString(920644) & Footer
 					Case 1
-						Label = StringTable.GetString(920663) & Footer & StringTable.GetString(920674) & ColumnSpecs(5).ColAssign(0) & StringTable.GetString(920361) & ColumnSpecs(6).ColAssign(0)
+						Label = StringTable.GetString(920663) & Footer & StringTable.GetString(920674) & ColumnSpecs(5).Values(0) & StringTable.GetString(920361) & ColumnSpecs(6).Values(0)
 					Case 2
-						Label = StringTable.GetString(920663) & Footer & StringTable.GetString(920697) & ColumnSpecs(163).ColAssign(0) & StringTable.GetString(920730)
+						Label = StringTable.GetString(920663) & Footer & StringTable.GetString(920697) & ColumnSpecs(163).Values(0) & StringTable.GetString(920730)
 					Case 3
-						Label = StringTable.GetString(920663) & Footer & StringTable.GetString(920743) & ColumnSpecs(163).ColAssign(0) & StringTable.GetString(920730)
+						Label = StringTable.GetString(920663) & Footer & StringTable.GetString(920743) & ColumnSpecs(163).Values(0) & StringTable.GetString(920730)
 					Case 4
-						Label = StringTable.GetString(920577) & ColumnSpecs(217).ColAssign(0) & StringTable.GetString(920592) & ColumnSpecs(218).ColAssign(0)
+						Label = StringTable.GetString(920577) & ColumnSpecs(217).Values(0) & StringTable.GetString(920592) & ColumnSpecs(218).Values(0)
 					Case 5
-						Label = StringTable.GetString(920577) & ColumnSpecs(219).ColAssign(0) & StringTable.GetString(920609) & ColumnSpecs(220).ColAssign(0)
+						Label = StringTable.GetString(920577) & ColumnSpecs(219).Values(0) & StringTable.GetString(920609) & ColumnSpecs(220).Values(0)
 				End Select
 			End If
 		End If
 
 		'(2) What statistic for R/sigma ?
-		_chartParams.RSpecType = CInt(ColumnSpecs(233).ColAssign(0))
-		_chartParams.RValues = CStr(ColumnSpecs(234).ColAssign(0))
+		_chartParams.RSpecType = CInt(ColumnSpecs(233).Values(0))
+		_chartParams.RValues = CStr(ColumnSpecs(234).Values(0))
 
 		'(3) Read in the options
-		_chartParams.PrimaryMult = MathHelper.ReadDouble(ColumnSpecs(12).ColAssign(0))
-		_chartParams.SecondaryMult = MathHelper.ReadDouble(ColumnSpecs(13).ColAssign(0))
+		_chartParams.PrimaryMult = MathHelper.ReadDouble(ColumnSpecs(12).Values(0))
+		_chartParams.SecondaryMult = MathHelper.ReadDouble(ColumnSpecs(13).Values(0))
 		_chartParams.PrimaryFlag = 1
 		_chartParams.SecondaryFlag = 1
 		' A multiplier of exactly 0 turns off the matching limit.
@@ -200,14 +200,14 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 		If _chartParams.SecondaryMult = 0 Then _chartParams.SecondaryFlag = 0
 
 		'(4) Read in the chart specifications
-		Residual = MathHelper.ReadDouble(ColumnSpecs(32).ColAssign(0))
-		Axial = MathHelper.ReadDouble(ColumnSpecs(19).ColAssign(0))
+		Residual = MathHelper.ReadDouble(ColumnSpecs(32).Values(0))
+		Axial = MathHelper.ReadDouble(ColumnSpecs(19).Values(0))
 
-		ControlChartRules.ParseSampleText(ColumnSpecs(33).ColAssign(0), _chartParams.LowerSpecFlag, _chartParams.LowerSpec)
-		ControlChartRules.ParseSampleText(ColumnSpecs(34).ColAssign(0), _chartParams.UpperSpecFlag, _chartParams.UpperSpec)
-		ControlChartRules.ParseSampleText(ColumnSpecs(35).ColAssign(0), _chartParams.TargetFlag, _chartParams.Target)
+		ControlChartRules.ParseSampleText(ColumnSpecs(33).Values(0), _chartParams.LowerSpecFlag, _chartParams.LowerSpec)
+		ControlChartRules.ParseSampleText(ColumnSpecs(34).Values(0), _chartParams.UpperSpecFlag, _chartParams.UpperSpec)
+		ControlChartRules.ParseSampleText(ColumnSpecs(35).Values(0), _chartParams.TargetFlag, _chartParams.Target)
 
-		Bins = CInt(ColumnSpecs(15).ColAssign(0))
+		Bins = CInt(ColumnSpecs(15).Values(0))
 
 		'(5) Read in the output options
 		If _chartParams.StageType = 0 Then
@@ -221,7 +221,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 		StartRow = _chartParams.FixedMeanInt
 		EndRow = Bins
 
-		ColumnNumber = CInt(MathHelper.ReadDouble(ColumnSpecs(66).ColAssign(0)))
+		ColumnNumber = CInt(MathHelper.ReadDouble(ColumnSpecs(66).Values(0)))
 		If ColumnNumber > 0 Then
 			' For example, ColumnNumber 3 gives nine "#" characters, then string 248804, then
 			' "000".
@@ -230,7 +230,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 			_chartParams.LabelFmt = New String("#"c, 9) & StringTable.GetString(5586)
 		End If
 
-		Misses = CInt(MathHelper.ReadDouble(ColumnSpecs(31).ColAssign(0)))
+		Misses = CInt(MathHelper.ReadDouble(ColumnSpecs(31).Values(0)))
 		' Any nonzero value, negative included, gives Dof 1.
 		If Misses = 0 Then
 			Dof = 0
@@ -245,23 +245,23 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 		_chartParams.UseRuns = 1
 		_chartParams.Showruns = 1
 
-		_chartParams.ShowEwmaXbar = CInt(ColumnSpecs(51).ColAssign(0))
-		_chartParams.ShowMA = CInt(ColumnSpecs(53).ColAssign(0))
-		_chartParams.MaWidth = CInt(MathHelper.ReadDouble(ColumnSpecs(18).ColAssign(0)))
-		_chartParams.ShowEwmaR = CInt(ColumnSpecs(52).ColAssign(0))
-		_chartParams.Ewma = MathHelper.ReadDouble(ColumnSpecs(17).ColAssign(0))
+		_chartParams.ShowEwmaXbar = CInt(ColumnSpecs(51).Values(0))
+		_chartParams.ShowMA = CInt(ColumnSpecs(53).Values(0))
+		_chartParams.MaWidth = CInt(MathHelper.ReadDouble(ColumnSpecs(18).Values(0)))
+		_chartParams.ShowEwmaR = CInt(ColumnSpecs(52).Values(0))
+		_chartParams.Ewma = MathHelper.ReadDouble(ColumnSpecs(17).Values(0))
 		ProgressReporter.DoEvents()
 		' Example: Ewma 0.2 gives 0.2 / 1.8 = 0.1111. The factor is left unchanged when neither
 		' EWMA chart is shown.
 		If _chartParams.ShowEwmaXbar <> 0 Or _chartParams.ShowEwmaR <> 0 Then _chartParams.EwmaFactor = _chartParams.Ewma / (2 - _chartParams.Ewma)
 
-		_chartParams.showCap = CInt(ColumnSpecs(47).ColAssign(0))
-		Retries = CInt(ColumnSpecs(253).ColAssign(0))
-		Stage = CInt(ColumnSpecs(46).ColAssign(0))
-		_chartParams.ShowXBARplot = CInt(ColumnSpecs(49).ColAssign(0))
-		_chartParams.ShowHistogram = CInt(ColumnSpecs(55).ColAssign(0))
-		_chartParams.ShowRplot = CInt(ColumnSpecs(50).ColAssign(0))
-		_chartParams.rowvarskip = CInt(MathHelper.ReadDouble(ColumnSpecs(16).ColAssign(0)))
+		_chartParams.showCap = CInt(ColumnSpecs(47).Values(0))
+		Retries = CInt(ColumnSpecs(253).Values(0))
+		Stage = CInt(ColumnSpecs(46).Values(0))
+		_chartParams.ShowXBARplot = CInt(ColumnSpecs(49).Values(0))
+		_chartParams.ShowHistogram = CInt(ColumnSpecs(55).Values(0))
+		_chartParams.ShowRplot = CInt(ColumnSpecs(50).Values(0))
+		_chartParams.rowvarskip = CInt(MathHelper.ReadDouble(ColumnSpecs(16).Values(0)))
 
 		_chartParams.showOOClabels = 1
 
@@ -283,12 +283,12 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 		'2 * pi
 		Beta = 6.28318530717958
 
-		Rounds = CInt(ColumnSpecs(44).ColAssign(0))
+		Rounds = CInt(ColumnSpecs(44).Values(0))
 		Counter = CellWriter.GetCount()
 
-		_chartParams.LabelVar = SpecParser.ReadFirstValue(0, ColumnSpecs(2).ColAssign(0))
+		_chartParams.LabelVar = SpecParser.ReadFirstValue(0, ColumnSpecs(2).Values(0))
 		ReDim PrimaryFactors(1)
-		Call CellWriter.ReadVariables(ColumnSpecs(2).ColAssign(0), 0, 0, Retry, PrimaryFactors)
+		Call CellWriter.ReadVariables(ColumnSpecs(2).Values(0), 0, 0, Retry, PrimaryFactors)
 		Code = 0
 		If Retry > 0 Then
 			_chartParams.LabelVar = PrimaryFactors(1).Var.VarNo
@@ -297,9 +297,9 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 			Code = CellWriter.CountObservations(_chartParams.LabelVar, Counter)
 		End If
 
-		_chartParams.PointLabelVar = SpecParser.ReadFirstValue(0, ColumnSpecs(228).ColAssign(0))
+		_chartParams.PointLabelVar = SpecParser.ReadFirstValue(0, ColumnSpecs(228).Values(0))
 		ReDim FactorSet4(1)
-		Call CellWriter.ReadVariables(ColumnSpecs(228).ColAssign(0), 0, 0, Zone, FactorSet4)
+		Call CellWriter.ReadVariables(ColumnSpecs(228).Values(0), 0, 0, Zone, FactorSet4)
 		Mode = 0
 		If Zone > 0 Then
 			_chartParams.PointLabelVar = FactorSet4(1).Var.VarNo
@@ -309,7 +309,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 		End If
 
 		If _chartParams.InputType = 1 Then
-			Call CellWriter.ReadVariables(ColumnSpecs(1).ColAssign(0), 0, 0, _chartParams.NumVars, FactorSet15)
+			Call CellWriter.ReadVariables(ColumnSpecs(1).Values(0), 0, 0, _chartParams.NumVars, FactorSet15)
 			' Multi-column input needs at least one variable. Otherwise the message in Headers(37)
 			' is shown and no chart is built.
 			If _chartParams.NumVars < 1 Then
@@ -323,12 +323,12 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 		' Level 1 is read from cell 56 and level 2 from cell 57.
 		ReDim Lengths(Repeat)
 		ReDim CellGrid(Repeat, 1)
-		Call CellWriter.ReadLevels(1, ColumnSpecs(56).ColAssign(0), Lengths, CellGrid)
-		Call CellWriter.ReadLevels(2, ColumnSpecs(57).ColAssign(0), Lengths, CellGrid)
+		Call CellWriter.ReadLevels(1, ColumnSpecs(56).Values(0), Lengths, CellGrid)
+		Call CellWriter.ReadLevels(2, ColumnSpecs(57).Values(0), Lengths, CellGrid)
 		ProgressReporter.DoEvents()
 
-		Batches = SpecParser.ReadFirstValue(0, ColumnSpecs(56).ColAssign(0))
-		Precision = SpecParser.ReadFirstValue(0, ColumnSpecs(57).ColAssign(0))
+		Batches = SpecParser.ReadFirstValue(0, ColumnSpecs(56).Values(0))
+		Precision = SpecParser.ReadFirstValue(0, ColumnSpecs(57).Values(0))
 
 		' Quota becomes 1 as soon as any level holds a positive entry. Exit For leaves only the
 		' inner loop, so the check after it is needed to stop the outer loop.
@@ -437,7 +437,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 		_chartParams.NumRows = Counter
 		_chartParams.RowStart = 1
 		_chartParams.RowStop = _chartParams.NumRows
-		PointCount = CInt(ColumnSpecs(45).ColAssign(0))
+		PointCount = CInt(ColumnSpecs(45).Values(0))
 		' 1 maps to 0; every other value, including 0, maps to 2.
 		If PointCount = 1 Then
 			PointCount = 0
@@ -462,10 +462,10 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 		Label = ""
 		If _chartParams.StageType = 0 Then
 			If _chartParams.CalcRows.Method = 4 Then
-				_chartParams.KeepRowsCalcOneVar = SpecParser.ReadFirstValue(0, ColumnSpecs(217).ColAssign(0))
+				_chartParams.KeepRowsCalcOneVar = SpecParser.ReadFirstValue(0, ColumnSpecs(217).Values(0))
 
 				ReDim FactorSet7(1)
-				Call CellWriter.ReadVariables(ColumnSpecs(217).ColAssign(0), 0, 0, Tier, FactorSet7)
+				Call CellWriter.ReadVariables(ColumnSpecs(217).Values(0), 0, 0, Tier, FactorSet7)
 				Group = 0
 				If Tier > 0 Then
 					_chartParams.KeepRowsCalcOneVar = FactorSet7(1).Var.VarNo
@@ -473,13 +473,13 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 					_chartParams.KeepRowsCalcOneVarDataType = FactorSet7(1).Var.DataType
 					Group = CellWriter.CountObservations(_chartParams.KeepRowsCalcOneVar, Counter)
 				End If
-				_chartParams.KeepRowsCalcOneVal = CStr(ColumnSpecs(218).ColAssign(0))
+				_chartParams.KeepRowsCalcOneVal = CStr(ColumnSpecs(218).Values(0))
 			End If
 			If _chartParams.CalcRows.Method = 5 Then
-				_chartParams.RemoveRowsCalcOneVar = SpecParser.ReadFirstValue(0, ColumnSpecs(219).ColAssign(0))
+				_chartParams.RemoveRowsCalcOneVar = SpecParser.ReadFirstValue(0, ColumnSpecs(219).Values(0))
 
 				ReDim FactorSet8(1)
-				Call CellWriter.ReadVariables(ColumnSpecs(219).ColAssign(0), 0, 0, Grade, FactorSet8)
+				Call CellWriter.ReadVariables(ColumnSpecs(219).Values(0), 0, 0, Grade, FactorSet8)
 				Batch = 0
 				If Grade > 0 Then
 					_chartParams.RemoveRowsCalcOneVar = FactorSet8(1).Var.VarNo
@@ -487,30 +487,30 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 					_chartParams.RemoveRowsCalcOneVarDataType = FactorSet8(1).Var.DataType
 					Batch = CellWriter.CountObservations(_chartParams.RemoveRowsCalcOneVar, Counter)
 				End If
-				_chartParams.RemoveRowsCalcOneVal = CStr(ColumnSpecs(220).ColAssign(0))
+				_chartParams.RemoveRowsCalcOneVal = CStr(ColumnSpecs(220).Values(0))
 			End If
 			If _chartParams.InputType = 1 Then
 				Select Case _chartParams.CalcRows.Method
 					Case 0, 1, 2, 3
 					Case 4
-						Label = StringTable.GetString(920577) & ColumnSpecs(217).ColAssign(0) & StringTable.GetString(920592) & ColumnSpecs(218).ColAssign(0)
+						Label = StringTable.GetString(920577) & ColumnSpecs(217).Values(0) & StringTable.GetString(920592) & ColumnSpecs(218).Values(0)
 					Case 5
-						Label = StringTable.GetString(920577) & ColumnSpecs(219).ColAssign(0) & StringTable.GetString(920609) & ColumnSpecs(220).ColAssign(0)
+						Label = StringTable.GetString(920577) & ColumnSpecs(219).Values(0) & StringTable.GetString(920609) & ColumnSpecs(220).Values(0)
 				End Select
 			Else
 				Select Case _chartParams.CalcRows.Method
 					Case 0
 						Label = StringTable.GetString(920644) & Footer & StringTable.GetString(50054)
 					Case 1
-						Label = StringTable.GetString(920663) & Footer & StringTable.GetString(920674) & ColumnSpecs(5).ColAssign(0) & StringTable.GetString(920361) & ColumnSpecs(6).ColAssign(0)
+						Label = StringTable.GetString(920663) & Footer & StringTable.GetString(920674) & ColumnSpecs(5).Values(0) & StringTable.GetString(920361) & ColumnSpecs(6).Values(0)
 					Case 2
-						Label = StringTable.GetString(920663) & Footer & StringTable.GetString(920697) & ColumnSpecs(163).ColAssign(0) & StringTable.GetString(920730)
+						Label = StringTable.GetString(920663) & Footer & StringTable.GetString(920697) & ColumnSpecs(163).Values(0) & StringTable.GetString(920730)
 					Case 3
-						Label = StringTable.GetString(920663) & Footer & StringTable.GetString(920743) & ColumnSpecs(163).ColAssign(0) & StringTable.GetString(920730)
+						Label = StringTable.GetString(920663) & Footer & StringTable.GetString(920743) & ColumnSpecs(163).Values(0) & StringTable.GetString(920730)
 					Case 4
-						Label = StringTable.GetString(920577) & ColumnSpecs(217).ColAssign(0) & StringTable.GetString(920592) & ColumnSpecs(218).ColAssign(0)
+						Label = StringTable.GetString(920577) & ColumnSpecs(217).Values(0) & StringTable.GetString(920592) & ColumnSpecs(218).Values(0)
 					Case 5
-						Label = StringTable.GetString(920577) & ColumnSpecs(219).ColAssign(0) & StringTable.GetString(920609) & ColumnSpecs(220).ColAssign(0)
+						Label = StringTable.GetString(920577) & ColumnSpecs(219).Values(0) & StringTable.GetString(920609) & ColumnSpecs(220).Values(0)
 				End Select
 			End If
 		End If

@@ -159,9 +159,9 @@ Partial Friend NotInheritable Class ContourGridBuilder
                         ' Channels 44 to 49 print their one-based index as a number; every other
                         ' channel is looked up by that index in ColumnNames.
                         Case 44 To 49
-                            CellPayloads(Orientation + 1) = CStr(SeriesInfos(Channel).Channel(0) + 1)
+                            CellPayloads(Orientation + 1) = CStr(SeriesInfos(Channel).Values(0) + 1)
                         Case Else
-                            CellPayloads(Orientation + 1) = ColumnNames(CInt(SeriesInfos(Channel).Channel(0) + 1))
+                            CellPayloads(Orientation + 1) = ColumnNames(CInt(SeriesInfos(Channel).Values(0) + 1))
                     End Select
                 Else
                     CellPayloads(Orientation + 1) = ""

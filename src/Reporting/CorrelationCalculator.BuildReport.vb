@@ -24,51 +24,51 @@ Namespace Reporting
 			On Error GoTo ErrorHandler
 			' Read the parameters
 			ValueTools.LoadLabels(itemCount, SeriesNames)
-			DefaultPointStyle.PrecisionMode = CInt(Sections(15).Col(0))
+			DefaultPointStyle.PrecisionMode = CInt(Sections(15).Values(0))
 			' Option value 1 maps to precision mode 0, and every other value maps to 2.
 			If DefaultPointStyle.PrecisionMode = 1 Then
 				DefaultPointStyle.PrecisionMode = 0
 			Else
 				DefaultPointStyle.PrecisionMode = 2
 			End If
-			SpecParser.ParseDistributionSpec(CStr(Sections(77).Col(0)), StringTable.GetString(199037), -1.0E+100, 1.0E+100, DefaultPointStyle.SpecCount, DefaultPointStyle.SpecValues, AxisLabel)
+			SpecParser.ParseDistributionSpec(CStr(Sections(77).Values(0)), StringTable.GetString(199037), -1.0E+100, 1.0E+100, DefaultPointStyle.SpecCount, DefaultPointStyle.SpecValues, AxisLabel)
 			' ParseDistributionSpec leaves an error text in AxisLabel on failure. A non-empty
 			' result is prefixed with a heading and shown to the user.
 			If Len(AxisLabel) > 0 Then
 				AxisLabel = StringTable.GetString(1249035) & AxisLabel
 				GoTo ShowMessage
 			End If
-			DefaultPointStyle.ValueFormat = ValueFormatter.FormatOption(Sections(133).Col(0), DefaultPointStyle.PrecisionMode)
-			DefaultPointStyle.PercentFormat = ValueFormatter.FormatOption(Sections(134).Col(0), DefaultPointStyle.PrecisionMode)
-			DefaultPointStyle.ProbFormat = ValueFormatter.FormatOption(Sections(137).Col(0), DefaultPointStyle.PrecisionMode)
-			DefaultPointStyle.StatFormat = ValueFormatter.FormatOption(Sections(13).Col(0), DefaultPointStyle.PrecisionMode)
-			DefaultPointStyle.CorrFormat = ValueFormatter.FormatOption(Sections(69).Col(0), DefaultPointStyle.PrecisionMode)
-			DefaultPointStyle.TestFormat = ValueFormatter.FormatOption(Sections(75).Col(0), DefaultPointStyle.PrecisionMode)
-			DefaultPointStyle.AltStatFormat = ValueFormatter.FormatOption(Sections(13).Col(0), DefaultPointStyle.PrecisionMode)
-			DefaultPointStyle.ZFormat = ValueFormatter.FormatOption(Sections(70).Col(0), DefaultPointStyle.PrecisionMode)
-			DefaultPointStyle.IterationLimit = CInt(MathHelper.ReadDouble(Sections(73).Col(0)))
-			lateArgs = New Object() {Sections(74).Col(0)}
+			DefaultPointStyle.ValueFormat = ValueFormatter.FormatOption(Sections(133).Values(0), DefaultPointStyle.PrecisionMode)
+			DefaultPointStyle.PercentFormat = ValueFormatter.FormatOption(Sections(134).Values(0), DefaultPointStyle.PrecisionMode)
+			DefaultPointStyle.ProbFormat = ValueFormatter.FormatOption(Sections(137).Values(0), DefaultPointStyle.PrecisionMode)
+			DefaultPointStyle.StatFormat = ValueFormatter.FormatOption(Sections(13).Values(0), DefaultPointStyle.PrecisionMode)
+			DefaultPointStyle.CorrFormat = ValueFormatter.FormatOption(Sections(69).Values(0), DefaultPointStyle.PrecisionMode)
+			DefaultPointStyle.TestFormat = ValueFormatter.FormatOption(Sections(75).Values(0), DefaultPointStyle.PrecisionMode)
+			DefaultPointStyle.AltStatFormat = ValueFormatter.FormatOption(Sections(13).Values(0), DefaultPointStyle.PrecisionMode)
+			DefaultPointStyle.ZFormat = ValueFormatter.FormatOption(Sections(70).Values(0), DefaultPointStyle.PrecisionMode)
+			DefaultPointStyle.IterationLimit = CInt(MathHelper.ReadDouble(Sections(73).Values(0)))
+			lateArgs = New Object() {Sections(74).Values(0)}
 			copyBack = New Boolean() {True}
 			' This is a late-bound call with a ByRef argument. copyBack reports whether the callee
 			' changed the argument, and only then is the option cell overwritten.
 			lateResult = NewLateBinding.LateGet(Nothing, GetType(Math), StringTable.GetString(180515), lateArgs, Nothing, Nothing, copyBack)
-			If copyBack(0) Then Sections(74).Col(0) = lateArgs(0)
+			If copyBack(0) Then Sections(74).Values(0) = lateArgs(0)
 			DefaultPointStyle.ShowNotes = CInt(lateResult)
-			DefaultPointStyle.ShowSection3 = CInt(Sections(149).Col(0))
-			DefaultPointStyle.ShowSection5 = CInt(Sections(163).Col(0))
-			DefaultPointStyle.ShowSection4 = CInt(Sections(150).Col(0))
-			DefaultPointStyle.ShowSection6 = CInt(Sections(151).Col(0))
-			DefaultPointStyle.ShowSection7 = CInt(Sections(152).Col(0))
-			DefaultPointStyle.ShowSection17 = CInt(Sections(154).Col(0))
-			DefaultPointStyle.ShowSection19 = CInt(Sections(164).Col(0))
-			DefaultPointStyle.ShowSection18 = CInt(Sections(155).Col(0))
-			DefaultPointStyle.ShowSection20 = CInt(Sections(156).Col(0))
-			DefaultPointStyle.ShowSection21 = CInt(Sections(157).Col(0))
-			ReadBoundedValue(Sections(71).Col(0), 0, 1, 0, 100, DefaultPointStyle.Alpha, FooterHeight)
+			DefaultPointStyle.ShowSection3 = CInt(Sections(149).Values(0))
+			DefaultPointStyle.ShowSection5 = CInt(Sections(163).Values(0))
+			DefaultPointStyle.ShowSection4 = CInt(Sections(150).Values(0))
+			DefaultPointStyle.ShowSection6 = CInt(Sections(151).Values(0))
+			DefaultPointStyle.ShowSection7 = CInt(Sections(152).Values(0))
+			DefaultPointStyle.ShowSection17 = CInt(Sections(154).Values(0))
+			DefaultPointStyle.ShowSection19 = CInt(Sections(164).Values(0))
+			DefaultPointStyle.ShowSection18 = CInt(Sections(155).Values(0))
+			DefaultPointStyle.ShowSection20 = CInt(Sections(156).Values(0))
+			DefaultPointStyle.ShowSection21 = CInt(Sections(157).Values(0))
+			ReadBoundedValue(Sections(71).Values(0), 0, 1, 0, 100, DefaultPointStyle.Alpha, FooterHeight)
 			' This converts the entered confidence percentage to an alpha. For example, 95 becomes
 			' (100-95)/100 = 0.05.
 			DefaultPointStyle.Alpha = (100 - DefaultPointStyle.Alpha) / 100
-			ReadBoundedValue(Sections(72).Col(0), 0, 1, 0, 0.5, DefaultPointStyle.TestAlpha, HeaderHeight)
+			ReadBoundedValue(Sections(72).Values(0), 0, 1, 0, 0.5, DefaultPointStyle.TestAlpha, HeaderHeight)
 			' ReadBoundedValue returns a status in its last argument, and any positive value rejects
 			' the option. Both checks run before either is tested, so one message covers both
 			' fields.
@@ -76,25 +76,25 @@ Namespace Reporting
 				AxisLabel = StringTable.GetString(1247886)
 				GoTo ShowMessage
 			End If
-			ReadBoundedValue(Sections(76).Col(0), 0, 1, 0, 1, DefaultPointStyle.Bounds1.UpBound, HeaderHeight)
+			ReadBoundedValue(Sections(76).Values(0), 0, 1, 0, 1, DefaultPointStyle.Bounds1.UpBound, HeaderHeight)
 			If HeaderHeight > 0 Then
 				AxisLabel = StringTable.GetString(1009452)
 				GoTo ShowMessage
 			End If
 			If DefaultPointStyle.ShowSection6 <> 0 Then
-				ReadBoundedValue(Sections(76).Col(0), 0, 0, -1, 0, DefaultPointStyle.Bounds2.LowBound, HeaderHeight)
+				ReadBoundedValue(Sections(76).Values(0), 0, 0, -1, 0, DefaultPointStyle.Bounds2.LowBound, HeaderHeight)
 				If HeaderHeight > 0 Then
 					AxisLabel = StringTable.GetString(1278714)
 					GoTo ShowMessage
 				End If
-				ReadBoundedValue(Sections(161).Col(0), 0, 0, 0, 1, DefaultPointStyle.Bounds2.UpBound, HeaderHeight)
+				ReadBoundedValue(Sections(161).Values(0), 0, 0, 0, 1, DefaultPointStyle.Bounds2.UpBound, HeaderHeight)
 				If HeaderHeight > 0 Then
 					AxisLabel = StringTable.GetString(1278813)
 					GoTo ShowMessage
 				End If
 			End If
 			If DefaultPointStyle.ShowSection7 <> 0 Then
-				ReadBoundedValue(Sections(158).Col(0), 0, 0, -1, 1, DefaultPointStyle.Bounds3.UpBound, HeaderHeight)
+				ReadBoundedValue(Sections(158).Values(0), 0, 0, -1, 1, DefaultPointStyle.Bounds3.UpBound, HeaderHeight)
 				If HeaderHeight > 0 Then
 					AxisLabel = StringTable.GetString(1278910)
 					GoTo ShowMessage
@@ -104,19 +104,19 @@ Namespace Reporting
 				DefaultPointStyle.Bounds3.LowBound = -DefaultPointStyle.Bounds3.UpBound
 			End If
 			If DefaultPointStyle.ShowSection20 <> 0 Then
-				ReadBoundedValue(Sections(159).Col(0), 0, 0, -1, 0, DefaultPointStyle.Bounds4.LowBound, HeaderHeight)
+				ReadBoundedValue(Sections(159).Values(0), 0, 0, -1, 0, DefaultPointStyle.Bounds4.LowBound, HeaderHeight)
 				If HeaderHeight > 0 Then
 					AxisLabel = StringTable.GetString(1278714)
 					GoTo ShowMessage
 				End If
-				ReadBoundedValue(Sections(162).Col(0), 0, 0, 0, 1, DefaultPointStyle.Bounds4.UpBound, HeaderHeight)
+				ReadBoundedValue(Sections(162).Values(0), 0, 0, 0, 1, DefaultPointStyle.Bounds4.UpBound, HeaderHeight)
 				If HeaderHeight > 0 Then
 					AxisLabel = StringTable.GetString(1278813)
 					GoTo ShowMessage
 				End If
 			End If
 			If DefaultPointStyle.ShowSection21 <> 0 Then
-				ReadBoundedValue(Sections(160).Col(0), 0, 0, -1, 1, DefaultPointStyle.Bounds5.UpBound, HeaderHeight)
+				ReadBoundedValue(Sections(160).Values(0), 0, 0, -1, 1, DefaultPointStyle.Bounds5.UpBound, HeaderHeight)
 				If HeaderHeight > 0 Then
 					AxisLabel = StringTable.GetString(1278910)
 					GoTo ShowMessage
@@ -151,8 +151,8 @@ Namespace Reporting
 			DefaultPointStyle.Bounds5.Alpha = DefaultPointStyle.TestAlpha
 			DefaultPointStyle.Bounds5.Z = Math.Abs(NormalDistribution.ComputeNormalQuantile(DefaultPointStyle.TestAlpha))
 
-			ReadBoundedValue(Sections(84).Col(0), 1, 1, 0, 1, DefaultPointStyle.LowerLimit, FooterHeight)
-			ReadBoundedValue(Sections(85).Col(0), 1, 1, 0, 1, DefaultPointStyle.UpperLimit, HeaderHeight)
+			ReadBoundedValue(Sections(84).Values(0), 1, 1, 0, 1, DefaultPointStyle.LowerLimit, FooterHeight)
+			ReadBoundedValue(Sections(85).Values(0), 1, 1, 0, 1, DefaultPointStyle.UpperLimit, HeaderHeight)
 			If FooterHeight + HeaderHeight > 0 Then
 				AxisLabel = StringTable.GetString(1248011)
 				GoTo ShowMessage
@@ -185,44 +185,44 @@ Namespace Reporting
 				DefaultPointStyle.LogRange = Math.Log((DefaultPointStyle.LimitRange + DefaultPointStyle.LogRange) / (DefaultPointStyle.LimitRange - DefaultPointStyle.LogRange))
 			End If
 
-			DefaultPointStyle.MissingOption = CInt(Sections(4).Col(0))
-			DefaultPointStyle.MatrixOption = CInt(Sections(138).Col(0))
+			DefaultPointStyle.MissingOption = CInt(Sections(4).Values(0))
+			DefaultPointStyle.MatrixOption = CInt(Sections(138).Values(0))
 
-			lateArgs = New Object() {Sections(2).Col(0)}
+			lateArgs = New Object() {Sections(2).Values(0)}
 			copyBack = New Boolean() {True}
 			lateResult = NewLateBinding.LateGet(Nothing, GetType(Strings), StringTable.GetString(488537), lateArgs, Nothing, Nothing, copyBack)
-			If copyBack(0) Then Sections(2).Col(0) = lateArgs(0)
+			If copyBack(0) Then Sections(2).Values(0) = lateArgs(0)
 			FooterText = CStr(lateResult)
 
 			' The entered count is stored minus one, and PointCount adds it back. For example, 5
 			' gives NumSurvivors 4 and PointCount 5.
-			LinePlotParms.NumSurvivors = CInt(MathHelper.ReadDouble(Sections(8).Col(0)) - 1)
-			LinePlotParms.ReportSubTitle = CStr(Sections(20).Col(0))
+			LinePlotParms.NumSurvivors = CInt(MathHelper.ReadDouble(Sections(8).Values(0)) - 1)
+			LinePlotParms.ReportSubTitle = CStr(Sections(20).Values(0))
 			DefaultPointStyle.SubTitle = LinePlotParms.ReportSubTitle
 			LinePlotParms.PlotSubtitle = ""
 			DefaultPointStyle.PointCount = LinePlotParms.NumSurvivors + 1
-			ReadBoundedValue(Sections(9).Col(0), 0, 1, 0, 1, DefaultPointStyle.TestOptions.Tolerance, HeaderHeight)
+			ReadBoundedValue(Sections(9).Values(0), 0, 1, 0, 1, DefaultPointStyle.TestOptions.Tolerance, HeaderHeight)
 			If HeaderHeight > 0 Then
 				AxisLabel = StringTable.GetString(1248207)
 				GoTo ShowMessage
 			End If
 
-			ColorIndex = SpecParser.ReadFirstValue(0, Sections(67).Col(0))
-			FontSize = SpecParser.ReadFirstValue(0, Sections(68).Col(0))
-			LineWidth = SpecParser.ReadFirstValue(0, Sections(41).Col(0))
-			LabelPrecision = SpecParser.ReadFirstValue(0, Sections(59).Col(0))
-			MajorTickCount = SpecParser.ReadFirstValue(0, Sections(60).Col(0))
-			PatternIndex = SpecParser.ReadFirstValue(0, Sections(61).Col(0))
-			StyleIndex = SpecParser.ReadFirstValue(0, Sections(62).Col(0))
-			DecimalPlaces = SpecParser.ReadFirstValue(0, Sections(63).Col(0))
-			ZoomLevel = SpecParser.ReadFirstValue(0, Sections(64).Col(0))
-			RotationAngle = SpecParser.ReadFirstValue(0, Sections(65).Col(0))
-			StartOffset = SpecParser.ReadFirstValue(0, Sections(66).Col(0))
-			EndOffset = SpecParser.ReadFirstValue(0, Sections(141).Col(0))
-			BarGap = SpecParser.ReadFirstValue(0, Sections(142).Col(0))
-			BarWidth = SpecParser.ReadFirstValue(0, Sections(143).Col(0))
-			ExportDpi = SpecParser.ReadFirstValue(0, Sections(144).Col(0))
-			PageNumber = SpecParser.ReadFirstValue(0, Sections(145).Col(0))
+			ColorIndex = SpecParser.ReadFirstValue(0, Sections(67).Values(0))
+			FontSize = SpecParser.ReadFirstValue(0, Sections(68).Values(0))
+			LineWidth = SpecParser.ReadFirstValue(0, Sections(41).Values(0))
+			LabelPrecision = SpecParser.ReadFirstValue(0, Sections(59).Values(0))
+			MajorTickCount = SpecParser.ReadFirstValue(0, Sections(60).Values(0))
+			PatternIndex = SpecParser.ReadFirstValue(0, Sections(61).Values(0))
+			StyleIndex = SpecParser.ReadFirstValue(0, Sections(62).Values(0))
+			DecimalPlaces = SpecParser.ReadFirstValue(0, Sections(63).Values(0))
+			ZoomLevel = SpecParser.ReadFirstValue(0, Sections(64).Values(0))
+			RotationAngle = SpecParser.ReadFirstValue(0, Sections(65).Values(0))
+			StartOffset = SpecParser.ReadFirstValue(0, Sections(66).Values(0))
+			EndOffset = SpecParser.ReadFirstValue(0, Sections(141).Values(0))
+			BarGap = SpecParser.ReadFirstValue(0, Sections(142).Values(0))
+			BarWidth = SpecParser.ReadFirstValue(0, Sections(143).Values(0))
+			ExportDpi = SpecParser.ReadFirstValue(0, Sections(144).Values(0))
+			PageNumber = SpecParser.ReadFirstValue(0, Sections(145).Values(0))
 
 			' The plot specification at Sections(78) is parsed only when the sum of these plot
 			' options is positive.
@@ -230,64 +230,64 @@ Namespace Reporting
 				+ StyleIndex + RotationAngle + StartOffset + EndOffset + BarGap + BarWidth + ExportDpi + PageNumber
 
 			If GridRows > 0 Then
-				SpecParser.ParseDistributionSpec(CStr(Sections(78).Col(0)), StringTable.GetString(199037), -1.0E+100, 1.0E+100, DefaultPointStyle.PlotSpecCount, DefaultPointStyle.PlotSpecValues, AxisLabel)
+				SpecParser.ParseDistributionSpec(CStr(Sections(78).Values(0)), StringTable.GetString(199037), -1.0E+100, 1.0E+100, DefaultPointStyle.PlotSpecCount, DefaultPointStyle.PlotSpecValues, AxisLabel)
 				If Len(AxisLabel) > 0 Then
 					AxisLabel = StringTable.GetString(1248298) & AxisLabel
 					GoTo ShowMessage
 				End If
 			End If
 
-			DefaultPointStyle.SortOption = CInt(Sections(17).Col(0))
-			DefaultPointStyle.ConstantOption = CInt(Sections(10).Col(0))
-			DefaultPointStyle.CovarianceOption = CInt(Sections(18).Col(0))
-			DefaultPointStyle.DigitsOption = CInt(Sections(12).Col(0))
-			DefaultPointStyle.LabelOption = CInt(Sections(80).Col(0))
-			DefaultPointStyle.TransformOption = CInt(Sections(81).Col(0))
-			DefaultPointStyle.ListData = CInt(Sections(16).Col(0))
-			DefaultPointStyle.RowOption = CInt(Sections(19).Col(0))
-			DefaultPointStyle.PlotOption = CInt(Sections(82).Col(0))
-			DefaultPointStyle.ScaleOption = CInt(Sections(83).Col(0))
-			DefaultPointStyle.NameFormat = CInt(Sections(14).Col(0))
-			DefaultPointStyle.ShowReport100 = CInt(Sections(110).Col(0))
-			DefaultPointStyle.ShowReport101 = CInt(Sections(111).Col(0))
-			DefaultPointStyle.ShowReport102 = CInt(Sections(112).Col(0))
-			DefaultPointStyle.ShowReport103 = CInt(Sections(113).Col(0))
-			DefaultPointStyle.ShowReport104 = CInt(Sections(114).Col(0))
-			DefaultPointStyle.ShowReport105 = CInt(Sections(115).Col(0))
-			DefaultPointStyle.ShowReport106 = CInt(Sections(116).Col(0))
-			DefaultPointStyle.ShowReport107 = CInt(Sections(117).Col(0))
-			DefaultPointStyle.ShowReport108 = CInt(Sections(119).Col(0))
-			DefaultPointStyle.ShowReport109 = CInt(Sections(120).Col(0))
-			DefaultPointStyle.ShowReport110 = CInt(Sections(121).Col(0))
-			DefaultPointStyle.ShowReport111 = CInt(Sections(122).Col(0))
-			DefaultPointStyle.ShowReport112 = CInt(Sections(123).Col(0))
-			DefaultPointStyle.ShowReport114 = CInt(Sections(19).Col(0))
-			DefaultPointStyle.ShowReport115 = CInt(Sections(131).Col(0))
+			DefaultPointStyle.SortOption = CInt(Sections(17).Values(0))
+			DefaultPointStyle.ConstantOption = CInt(Sections(10).Values(0))
+			DefaultPointStyle.CovarianceOption = CInt(Sections(18).Values(0))
+			DefaultPointStyle.DigitsOption = CInt(Sections(12).Values(0))
+			DefaultPointStyle.LabelOption = CInt(Sections(80).Values(0))
+			DefaultPointStyle.TransformOption = CInt(Sections(81).Values(0))
+			DefaultPointStyle.ListData = CInt(Sections(16).Values(0))
+			DefaultPointStyle.RowOption = CInt(Sections(19).Values(0))
+			DefaultPointStyle.PlotOption = CInt(Sections(82).Values(0))
+			DefaultPointStyle.ScaleOption = CInt(Sections(83).Values(0))
+			DefaultPointStyle.NameFormat = CInt(Sections(14).Values(0))
+			DefaultPointStyle.ShowReport100 = CInt(Sections(110).Values(0))
+			DefaultPointStyle.ShowReport101 = CInt(Sections(111).Values(0))
+			DefaultPointStyle.ShowReport102 = CInt(Sections(112).Values(0))
+			DefaultPointStyle.ShowReport103 = CInt(Sections(113).Values(0))
+			DefaultPointStyle.ShowReport104 = CInt(Sections(114).Values(0))
+			DefaultPointStyle.ShowReport105 = CInt(Sections(115).Values(0))
+			DefaultPointStyle.ShowReport106 = CInt(Sections(116).Values(0))
+			DefaultPointStyle.ShowReport107 = CInt(Sections(117).Values(0))
+			DefaultPointStyle.ShowReport108 = CInt(Sections(119).Values(0))
+			DefaultPointStyle.ShowReport109 = CInt(Sections(120).Values(0))
+			DefaultPointStyle.ShowReport110 = CInt(Sections(121).Values(0))
+			DefaultPointStyle.ShowReport111 = CInt(Sections(122).Values(0))
+			DefaultPointStyle.ShowReport112 = CInt(Sections(123).Values(0))
+			DefaultPointStyle.ShowReport114 = CInt(Sections(19).Values(0))
+			DefaultPointStyle.ShowReport115 = CInt(Sections(131).Values(0))
 
 			If DefaultPointStyle.ShowReport107 <> 0 Then
 				DefaultPointStyle.TestOptions.Test1On = 1
-				ReadBoundedValue(Sections(9).Col(0), 0, 1, 0, 1, DefaultPointStyle.TestOptions.Test1Value, HeaderHeight)
+				ReadBoundedValue(Sections(9).Values(0), 0, 1, 0, 1, DefaultPointStyle.TestOptions.Test1Value, HeaderHeight)
 			Else
 				DefaultPointStyle.TestOptions.Test1On = 0
 			End If
 			If DefaultPointStyle.ShowReport111 <> 0 Then
 				DefaultPointStyle.TestOptions.Test2On = 1
-				ReadBoundedValue(Sections(135).Col(0), 0, 1, 0, 1, DefaultPointStyle.TestOptions.Test2Value, HeaderHeight)
+				ReadBoundedValue(Sections(135).Values(0), 0, 1, 0, 1, DefaultPointStyle.TestOptions.Test2Value, HeaderHeight)
 			Else
 				DefaultPointStyle.TestOptions.Test2On = 0
 			End If
 			If DefaultPointStyle.ShowReport112 <> 0 Then
 				DefaultPointStyle.TestOptions.Test3On = 1
-				ReadBoundedValue(Sections(125).Col(0), 0, 1, 0, 1, DefaultPointStyle.TestOptions.Test3Value, HeaderHeight)
-				DefaultPointStyle.RangeMode = CInt(Sections(118).Col(0))
+				ReadBoundedValue(Sections(125).Values(0), 0, 1, 0, 1, DefaultPointStyle.TestOptions.Test3Value, HeaderHeight)
+				DefaultPointStyle.RangeMode = CInt(Sections(118).Values(0))
 				' With RangeMode 0, four single values are read and the high and low values must
 				' differ by at least 1e-8. On success the list parsing below is skipped. Any other
 				' mode reads a list from Sections(11) instead.
 				If DefaultPointStyle.RangeMode = 0 Then
-					ReadBoundedValue(Sections(126).Col(0), 0, 1, 0, 1.0E+100, DefaultPointStyle.RangeLow, HeaderHeight)
-					ReadBoundedValue(Sections(127).Col(0), 0, 1, 0, 1.0E+100, DefaultPointStyle.RangeValue2, HeaderHeight)
-					ReadBoundedValue(Sections(128).Col(0), 0, 1, 0, 1.0E+100, DefaultPointStyle.RangeValue3, HeaderHeight)
-					ReadBoundedValue(Sections(129).Col(0), 0, 1, 0, 1.0E+100, DefaultPointStyle.RangeHigh, HeaderHeight)
+					ReadBoundedValue(Sections(126).Values(0), 0, 1, 0, 1.0E+100, DefaultPointStyle.RangeLow, HeaderHeight)
+					ReadBoundedValue(Sections(127).Values(0), 0, 1, 0, 1.0E+100, DefaultPointStyle.RangeValue2, HeaderHeight)
+					ReadBoundedValue(Sections(128).Values(0), 0, 1, 0, 1.0E+100, DefaultPointStyle.RangeValue3, HeaderHeight)
+					ReadBoundedValue(Sections(129).Values(0), 0, 1, 0, 1.0E+100, DefaultPointStyle.RangeHigh, HeaderHeight)
 					If Math.Abs(DefaultPointStyle.RangeHigh - DefaultPointStyle.RangeLow) < 0.00000001 Then
 						AxisLabel = StringTable.GetString(1249096)
 						GoTo ShowMessage
@@ -295,7 +295,7 @@ Namespace Reporting
 						GoTo ReadCurveOption
 					End If
 				End If
-				SpecParser.ParseDistributionSpec(CStr(Sections(11).Col(0)), StringTable.GetString(425072), -1.0E+100, 1.0E+100, DefaultPointStyle.RangeCount, DefaultPointStyle.RangeValues, AxisLabel)
+				SpecParser.ParseDistributionSpec(CStr(Sections(11).Values(0)), StringTable.GetString(425072), -1.0E+100, 1.0E+100, DefaultPointStyle.RangeCount, DefaultPointStyle.RangeValues, AxisLabel)
 				If Len(AxisLabel) > 0 Then
 					AxisLabel = StringTable.GetString(1247837) & AxisLabel
 					GoTo ShowMessage
@@ -303,16 +303,16 @@ Namespace Reporting
 ReadCurveOption:
 				' The curve option is read only when test 3 is on, and section 113 is written only
 				' under section 112.
-				DefaultPointStyle.ShowReport113 = CInt(Sections(136).Col(0))
+				DefaultPointStyle.ShowReport113 = CInt(Sections(136).Values(0))
 			Else
 				DefaultPointStyle.TestOptions.Test3On = 0
 			End If
 			If DefaultPointStyle.ShowReport114 Or DefaultPointStyle.ShowReport115 Then
-				ReadBoundedValue(Sections(139).Col(0), 0, 1, 0, 1, DefaultPointStyle.SmoothingValue, HeaderHeight)
+				ReadBoundedValue(Sections(139).Values(0), 0, 1, 0, 1, DefaultPointStyle.SmoothingValue, HeaderHeight)
 			End If
 
 			DefaultPointStyle.GroupFactors = New Factors.FactorType(1) {}
-			CellWriter.ReadVariables(Sections(1).Col(0), 0, 0, DefaultPointStyle.GroupCount, DefaultPointStyle.GroupFactors)
+			CellWriter.ReadVariables(Sections(1).Values(0), 0, 0, DefaultPointStyle.GroupCount, DefaultPointStyle.GroupFactors)
 			' Exactly one group variable is required, and none or several stop the run.
 			If DefaultPointStyle.GroupCount <> 1 Then
 				AxisLabel = StringTable.GetString(1249155)
@@ -321,7 +321,7 @@ ReadCurveOption:
 			' The group variable is treated as text or numeric whatever its stored type.
 			DefaultPointStyle.GroupFactors(1).Var.InternalType = FENBEFEN.Enums._InternalType.TextOrNumeric
 
-			CellWriter.ReadVariables(Sections(3).Col(0), 0, 0, DefaultPointStyle.VariableCount, DefaultPointStyle.VariableFactors)
+			CellWriter.ReadVariables(Sections(3).Values(0), 0, 0, DefaultPointStyle.VariableCount, DefaultPointStyle.VariableFactors)
 			' At least two variables must be selected.
 			If DefaultPointStyle.VariableCount < 2 Then
 				AxisLabel = StringTable.GetString(1279106)
@@ -329,7 +329,7 @@ ReadCurveOption:
 			End If
 			If DefaultPointStyle.VariableCount >= 2 Then
 				DefaultPointStyle.PartialFactors = New Factors.FactorType(1) {}
-				CellWriter.ReadVariables(Sections(5).Col(0), 0, 0, DefaultPointStyle.PartialCount, DefaultPointStyle.PartialFactors)
+				CellWriter.ReadVariables(Sections(5).Values(0), 0, 0, DefaultPointStyle.PartialCount, DefaultPointStyle.PartialFactors)
 				If DefaultPointStyle.PartialCount >= 1 Then
 					DefaultPointStyle.PartialCount = 1
 					DefaultPointStyle.PartialFactors(1).Var.InternalType = FENBEFEN.Enums._InternalType.TextOrNumeric
@@ -337,7 +337,7 @@ ReadCurveOption:
 			Else
 				DefaultPointStyle.PartialCount = 0
 			End If
-			CellWriter.ReadVariables(Sections(6).Col(0), 0, 0, DefaultPointStyle.FrequencyCount, DefaultPointStyle.FrequencyFactors)
+			CellWriter.ReadVariables(Sections(6).Values(0), 0, 0, DefaultPointStyle.FrequencyCount, DefaultPointStyle.FrequencyFactors)
 			' At most one frequency variable is allowed, and zero means unweighted.
 			If DefaultPointStyle.FrequencyCount > 1 Then
 				AxisLabel = StringTable.GetString(1249347)

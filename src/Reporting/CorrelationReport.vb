@@ -119,36 +119,36 @@ Namespace Reporting
             On Error GoTo ErrorHandler
             'Label Descriptions... read back labels
             ValueTools.LoadTitles(iRow, Title)
-            showReliability = CInt(options(6).DataA(0))
-            showCountTable = CInt(options(7).DataA(0))
-            showPercentTable = CInt(options(8).DataA(0))
-            showItemDetail = CInt(options(9).DataA(0))
-            showCorrelation = CInt(options(10).DataA(0))
-            showCovariance = CInt(options(11).DataA(0))
+            showReliability = CInt(options(6).Values(0))
+            showCountTable = CInt(options(7).Values(0))
+            showPercentTable = CInt(options(8).Values(0))
+            showItemDetail = CInt(options(9).Values(0))
+            showCorrelation = CInt(options(10).Values(0))
+            showCovariance = CInt(options(11).Values(0))
             If showCovariance + showCorrelation <> 0 Then
                 showMatrix = -1
             Else
                 showMatrix = 0
             End If
-            labelFormat = CInt(options(4).DataA(0))
-            decimalFormat = CInt(options(5).DataA(0))
+            labelFormat = CInt(options(4).Values(0))
+            decimalFormat = CInt(options(5).Values(0))
             ' Option value 1 selects no decimals; any other value selects two.
             If decimalFormat = 1 Then
                 decimalFormat = 0
             Else
                 decimalFormat = 2
             End If
-            zeroTolerance = MathHelper.ReadDouble(options(3).DataA(0))
+            zeroTolerance = MathHelper.ReadDouble(options(3).Values(0))
             'Obtain item variables
-            CellWriter.ReadVariables(options(1).DataA(0), 0, 0, numItems, itemFactors)
+            CellWriter.ReadVariables(options(1).Values(0), 0, 0, numItems, itemFactors)
             If numItems < 1 Then
                 errorMessage = Title(2)
                 GoTo FatalError
             End If
             ProgressReporter.DoEvents()
             'Obtain frequency variable
-            freqVariable = SpecParser.ReadFirstValue(0, options(2).DataA(0))
-            CellWriter.ReadVariables(options(2).DataA(0), 0, 0, freqCount, freqFactors)
+            freqVariable = SpecParser.ReadFirstValue(0, options(2).Values(0))
+            CellWriter.ReadVariables(options(2).Values(0), 0, 0, freqCount, freqFactors)
             ' The frequency variable is appended after the items at index numItems + 1, so loops
             ' over 1 to numItems never touch it.
             If freqVariable > 0 Then

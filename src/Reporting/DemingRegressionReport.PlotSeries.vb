@@ -52,7 +52,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
         Next I2
         ' NumRows tells the plot writer how many of the filled slots to use.
         PlotParameters.NumRows = Regression.Group(I1).N
-        PlotParameters.EditInteractive = CInt(FormatTable(109).Head(0))
+        PlotParameters.EditInteractive = CInt(FormatTable(109).Values(0))
 
         ' A Resid value outside the four kinds leaves ResidLabel unset and the y label unchanged.
         Dim ResidLabel As String
@@ -103,7 +103,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
         PlotParameters.ShowNoInt = FormatTable(108).ShowNoInt
         ' The status message uses the finished axis labels, so it must follow both Select blocks.
         PlotParameters.OutMsg = StringTable.GetString(1002167) & PlotParameters.Labels.Y & StringTable.GetString(560752) & PlotParameters.Labels.X
-        PlotWriter2.WritePlot(PlotParameters, Arr, Section3Row, Section3Headers, FormatTable(108).Head(0), Panel)
+        PlotWriter2.WritePlot(PlotParameters, Arr, Section3Row, Section3Headers, FormatTable(108).Values(0), Panel)
     End Sub
 
     '*************************************
@@ -140,7 +140,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
         End Select
         Dim T As String
         T = StringTable.GetString(917920) & XL
-        Call PlotRenderer.CreateHistogram("", FormatTable(111).Head(0), CInt(FormatTable(112).Head(0)), FormatTable(111).MultiSubType, Section3Row, Section3Headers, Regression.Group(I1).N, DD, T, XL, Panel)
+        Call PlotRenderer.CreateHistogram("", FormatTable(111).Values(0), CInt(FormatTable(112).Values(0)), FormatTable(111).MultiSubType, Section3Row, Section3Headers, Regression.Group(I1).N, DD, T, XL, Panel)
     End Sub
 
     '****************************************

@@ -15,7 +15,7 @@ Partial Friend NotInheritable Class FitReportWriter
 		CF.FPT.YVar = CF.YVar
 		CF.FPT.LabY = CellWriter.ComputeLimit(CF.VariableNames, 0, 0, CF.YVar)
 		' The stored list index is zero-based, while FuncSym is indexed from one.
-		CF.FPT.YTransNo = Sections(2).iArray(0) + 1
+		CF.FPT.YTransNo = Sections(2).Values(0) + 1
 		CF.FPT.LabTranY = ValueFormatter.ResolveLabel(0, CF.FuncSym(CF.FPT.YTransNo), StringTable.GetString(3922), CF.FPT.LabY)
 		CF.FPT.XVar = CF.XVar
 		CF.FPT.LabX = CellWriter.ComputeLimit(CF.VariableNames, 0, 0, CF.XVar)
@@ -105,19 +105,19 @@ Partial Friend NotInheritable Class FitReportWriter
 		Next
 #End Region
 #Region "Cutoff Ontology Function"
-		CF.FPT.Azero = MathHelper.ReadDouble(Sections(51).iArray(0))
+		CF.FPT.Azero = MathHelper.ReadDouble(Sections(51).Values(0))
 #End Region
 #Region "Iterations"
-		If IsNumeric(Sections(71).iArray(0)) Then
-			CF.ScaleFactor = MathHelper.ReadDouble(Sections(71).iArray(0))
+		If IsNumeric(Sections(71).Values(0)) Then
+			CF.ScaleFactor = MathHelper.ReadDouble(Sections(71).Values(0))
 		Else
 			' A non-numeric entry falls back to the square root of pi/2, about 1.2533.
 			CF.ScaleFactor = Math.Sqrt(1.570796326794895)
 		End If
-		CF.Lambda = MathHelper.ReadDouble(Sections(46).iArray(0))
-		CF.LambdaIncrease = MathHelper.ReadDouble(Sections(47).iArray(0))
-		CF.LambdaDecrease = MathHelper.ReadDouble(Sections(48).iArray(0))
-		CF.NashPhi = MathHelper.ReadDouble(Sections(49).iArray(0))
+		CF.Lambda = MathHelper.ReadDouble(Sections(46).Values(0))
+		CF.LambdaIncrease = MathHelper.ReadDouble(Sections(47).Values(0))
+		CF.LambdaDecrease = MathHelper.ReadDouble(Sections(48).Values(0))
+		CF.NashPhi = MathHelper.ReadDouble(Sections(49).Values(0))
 		' Lambda, LambdaDecrease and LambdaIncrease must each lie in 1E-9 to 1000, and NashPhi in
 		' 0 to 100; only the first failure is reported.
 		If CF.Lambda < 0.000000001 Or CF.Lambda > 1000 Then
@@ -136,33 +136,33 @@ Partial Friend NotInheritable Class FitReportWriter
             CF.FormError = ReportSettings.MessageTexts(581)
 			Exit Sub
 		End If
-		CF.MaxIters = CInt(MathHelper.ReadDouble(Sections(50).iArray(0)))
-		CF.ShowPercentiles = Sections(65).iArray(0)
-		CF.ShowNormalityTest = Sections(64).iArray(0)
-		CF.ShowIters = Sections(56).iArray(0)
-		CF.ShowRS = Sections(55).iArray(0)
-		CF.ShowSearch = Sections(167).iArray(0)
-		CF.ShowEstimation = Sections(53).iArray(0)
-		CF.ShowHighPrecision = Sections(62).iArray(0)
-		CF.ShowAOV = Sections(61).iArray(0)
-		CF.ShowCorrs = Sections(57).iArray(0)
-		CF.ShowResid = Sections(58).iArray(0)
-		CF.FPT.Alpha = MathHelper.ReadDouble(Sections(54).iArray(0))
+		CF.MaxIters = CInt(MathHelper.ReadDouble(Sections(50).Values(0)))
+		CF.ShowPercentiles = Sections(65).Values(0)
+		CF.ShowNormalityTest = Sections(64).Values(0)
+		CF.ShowIters = Sections(56).Values(0)
+		CF.ShowRS = Sections(55).Values(0)
+		CF.ShowSearch = Sections(167).Values(0)
+		CF.ShowEstimation = Sections(53).Values(0)
+		CF.ShowHighPrecision = Sections(62).Values(0)
+		CF.ShowAOV = Sections(61).Values(0)
+		CF.ShowCorrs = Sections(57).Values(0)
+		CF.ShowResid = Sections(58).Values(0)
+		CF.FPT.Alpha = MathHelper.ReadDouble(Sections(54).Values(0))
 		' Converts a percentage confidence level to a tail probability, for example 95 becomes
 		' 0.05.
 		CF.FPT.Alpha = (100 - CF.FPT.Alpha) / 100
-		CF.StoreYhat = SpecParser.ReadFirstValue(0, Sections(83).iArray(0))
-		CF.StoreResid = SpecParser.ReadFirstValue(0, Sections(84).iArray(0))
-		CF.StoreLCL = SpecParser.ReadFirstValue(0, Sections(85).iArray(0))
-		CF.StoreUCL = SpecParser.ReadFirstValue(0, Sections(86).iArray(0))
+		CF.StoreYhat = SpecParser.ReadFirstValue(0, Sections(83).Values(0))
+		CF.StoreResid = SpecParser.ReadFirstValue(0, Sections(84).Values(0))
+		CF.StoreLCL = SpecParser.ReadFirstValue(0, Sections(85).Values(0))
+		CF.StoreUCL = SpecParser.ReadFirstValue(0, Sections(86).Values(0))
 		CF.StoreFlag = CF.StoreYhat + CF.StoreResid + CF.StoreLCL + CF.StoreUCL
-		CF.ShowProbPlotRaw = Sections(89).iArray(0)
-		CF.ShowProbPlotTrans = Sections(90).iArray(0)
-		CF.ShowFuncPlotRaw = Sections(59).iArray(0)
-		CF.ShowFuncPlotTrans = Sections(60).iArray(0)
-		CF.ShowResidPlotRaw = Sections(87).iArray(0)
-		CF.ShowResidPlotTrans = Sections(88).iArray(0)
-		CF.FPT.NumFpts = CInt(MathHelper.ReadDouble(Sections(55).iArray(0)))
+		CF.ShowProbPlotRaw = Sections(89).Values(0)
+		CF.ShowProbPlotTrans = Sections(90).Values(0)
+		CF.ShowFuncPlotRaw = Sections(59).Values(0)
+		CF.ShowFuncPlotTrans = Sections(60).Values(0)
+		CF.ShowResidPlotRaw = Sections(87).Values(0)
+		CF.ShowResidPlotTrans = Sections(88).Values(0)
+		CF.FPT.NumFpts = CInt(MathHelper.ReadDouble(Sections(55).Values(0)))
 		' With response transformation 6 the transformed-scale plots are switched off.
 		If CF.FPT.YTransNo = 6 Then
 			CF.ShowProbPlotTrans = 0

@@ -14,7 +14,7 @@ Partial Friend NotInheritable Class FitReportWriter2
 
     ' This plot is drawn only when ShowResidPlotRaw is nonzero.
     If FitType3.ShowResidPlotRaw = 0 Then Exit Sub
-    SPin.EditInteractive = CInt(Cells(PlotNum).Op(0))
+    SPin.EditInteractive = CInt(Cells(PlotNum).Values(0))
     SPin.VariableLabels = FitType3.VariableNames
     SPin.Formtype = FENBEFEN.Enums._FormType.ScatPlotFrm1
     SPin.Overlay = 0
@@ -83,7 +83,7 @@ Partial Friend NotInheritable Class FitReportWriter2
     ProgressReporter.DoEvents()
 
     'Do the plot
-    PlotWriter2.WritePlot(SPin, PlotData, FitType3.FPT.NumPlots, FitType3.WmfName, Cells(TmpPlotNum).Op(0), _panelForm)
+    PlotWriter2.WritePlot(SPin, PlotData, FitType3.FPT.NumPlots, FitType3.WmfName, Cells(TmpPlotNum).Values(0), _panelForm)
     ProgressReporter.DoEvents()
   End Sub
 
@@ -97,8 +97,8 @@ Partial Friend NotInheritable Class FitReportWriter2
     Dim PlotData() As ScatterPlots.PlotArrayType
 
 
-    If Cells(90).Op(0) = 0 Then Exit Sub
-    SPIN.EditInteractive = CInt(Cells(PlotNum2).Op(0))
+    If Cells(90).Values(0) = 0 Then Exit Sub
+    SPIN.EditInteractive = CInt(Cells(PlotNum2).Values(0))
     SPIN.VariableLabels = FitType3.VariableNames
     SPIN.Formtype = FENBEFEN.Enums._FormType.ScatPlotFrm1
     SPIN.Overlay = 0
@@ -167,7 +167,7 @@ Partial Friend NotInheritable Class FitReportWriter2
     ProgressReporter.DoEvents()
 
     'Do the plot
-    PlotWriter2.WritePlot(SPIN, PlotData, FitType3.FPT.NumPlots, FitType3.WmfName, Cells(PlotNum).Op(0), _panelForm)
+    PlotWriter2.WritePlot(SPIN, PlotData, FitType3.FPT.NumPlots, FitType3.WmfName, Cells(PlotNum).Values(0), _panelForm)
     ProgressReporter.DoEvents()
   End Sub
 
@@ -176,7 +176,7 @@ Partial Friend NotInheritable Class FitReportWriter2
     ' This plot is drawn only when ShowResidPlotTrans is nonzero.
     If FitType3.ShowResidPlotTrans = 0 Then Exit Sub
 
-    SPIN.EditInteractive = CInt(Cells(PlotNum2).Op(0))
+    SPIN.EditInteractive = CInt(Cells(PlotNum2).Values(0))
     SPIN.VariableLabels = FitType3.VariableNames
     SPIN.Formtype = FENBEFEN.Enums._FormType.ScatPlotFrm1
     SPIN.Overlay = 0
@@ -233,7 +233,7 @@ Partial Friend NotInheritable Class FitReportWriter2
     ProgressReporter.DoEvents()
 
     'Do the plot
-    PlotWriter2.WritePlot(SPIN, PlotData, FitType3.FPT.NumPlots, FitType3.WmfName, Cells(PlotNum).Op(0), _panelForm)
+    PlotWriter2.WritePlot(SPIN, PlotData, FitType3.FPT.NumPlots, FitType3.WmfName, Cells(PlotNum).Values(0), _panelForm)
     ProgressReporter.DoEvents()
   End Sub
   Private Sub ShowSpreadLocationPlot(ByVal PlotNum As Integer, ByVal PlotNum2 As Integer, ByRef FitType3 As FitModels.CFitType)
@@ -244,7 +244,7 @@ Partial Friend NotInheritable Class FitReportWriter2
     Dim i As Integer
 
 
-    If Cells(91).Op(0) = 0 Then Exit Sub
+    If Cells(91).Values(0) = 0 Then Exit Sub
     FitType3.FPT.DataType = 1
 
     FitType3.FPT.InSp.Offset = 60

@@ -21,7 +21,7 @@ Partial Friend NotInheritable Class PlotBuilder
 		
 		GraphParms.Formtype = FENBEFEN.Enums._FormType.ScatPlotFrm1
 		
-		GraphParms.EditInteractive = CInt(_plotSpecs(_editPlotIndex).SparedParms(0))
+		GraphParms.EditInteractive = CInt(_plotSpecs(_editPlotIndex).Values(0))
 		
 		GraphParms.Overlay = 0
 		GraphParms.NumGroups = _analysisInput.Channels
@@ -86,7 +86,7 @@ Partial Friend NotInheritable Class PlotBuilder
 		' usable rows nothing is written.
 		If (NumObs > 0) Then
 			GraphParms.NumRows = NumObs
-			PlotWriter2.WritePlot(GraphParms, PlotArray, _metaFileCount, _metaFileNames, _plotSpecs(_plotIndex).SparedParms(0), _panelForm)
+			PlotWriter2.WritePlot(GraphParms, PlotArray, _metaFileCount, _metaFileNames, _plotSpecs(_plotIndex).Values(0), _panelForm)
 		End If
 	End Sub
 	
@@ -108,7 +108,7 @@ Partial Friend NotInheritable Class PlotBuilder
 		
 		GraphParms.Formtype = FENBEFEN.Enums._FormType.ScatPlotFrm1
 		
-		GraphParms.EditInteractive = CInt(_plotSpecs(_editPlotIndex).SparedParms(0))
+		GraphParms.EditInteractive = CInt(_plotSpecs(_editPlotIndex).Values(0))
 		
 		GraphParms.Overlay = 0
 		GraphParms.NumGroups = _analysisInput.Channels
@@ -172,7 +172,7 @@ Partial Friend NotInheritable Class PlotBuilder
 		' none remain.
 		If (NumObs > 0) Then
 			GraphParms.NumRows = NumObs
-			PlotWriter2.WritePlot(GraphParms, PlotArray, _metaFileCount, _metaFileNames, _plotSpecs(_plotIndex).SparedParms(0), _panelForm)
+			PlotWriter2.WritePlot(GraphParms, PlotArray, _metaFileCount, _metaFileNames, _plotSpecs(_plotIndex).Values(0), _panelForm)
 		End If
 	End Sub
 	

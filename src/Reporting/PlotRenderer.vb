@@ -104,7 +104,7 @@ Module PlotRenderer
         SSPL.NumGroups = 1
         ReDim SSPL.GroupName(1)
         SSPL.GroupName(1) = StringTable.GetString(570807)
-        SSPL.EditInteractive = EditSettings.EditInteractive(0)
+        SSPL.EditInteractive = EditSettings.Values(0)
         SSPL.ShowRadiusPct = SPL.ShowRadiusPct
         SSPL.ShowNoInt = SPL.ShowNoInt
         SSPL.ShowAlpha = SPL.ShowAlpha
@@ -139,7 +139,7 @@ Module PlotRenderer
         Next CurRow
         ProgressReporter.DoEvents()
 
-        ProbPlotBuilder.CmdProbPlotInit(SSPL, XYData, NumMetaFiles, MetaFileNames, SPL.EditInteractive(0), SPL.ProbPlotType, vp)
+        ProbPlotBuilder.CmdProbPlotInit(SSPL, XYData, NumMetaFiles, MetaFileNames, SPL.Values(0), SPL.ProbPlotType, vp)
     End Sub
     Public Function GetScatterTitle(ByRef RotateFlag As Integer, ByRef ClusterOb() As ReportTypes.CellRecord,
                     ByRef SPL As ReportTypes.ScatPlotInType, ByRef ScatPlot As ScatterPlots.ScatterPlotType, ByRef ClusObCenterDim As Integer, ByRef ClusterCenters(,) As Double, ByRef NumPoints() As Integer, ByRef VarLabels() As String, ByRef AddString As String, ByRef ExtraText As String, ByRef XF As Double, ByRef YF As Double, ByRef vp As Object) As String

@@ -18,7 +18,7 @@ Partial Friend NotInheritable Class PlotReportBuilder
             .Formtype = FENBEFEN.Enums._FormType.ScatPlotFrm1
 
             ' CInt throws if the stored text is not numeric.
-            .EditInteractive = CInt(_plotDefinitions(_plotGroupIndex).Txt(0))
+            .EditInteractive = CInt(_plotDefinitions(_plotGroupIndex).Values(0))
             .Overlay = 0
             .NumGroups = _dataSet.Channels
             .NumRows = _dataSet.Mode
@@ -73,7 +73,7 @@ Partial Friend NotInheritable Class PlotReportBuilder
             ' every row fails the filter.
             If k > 0 Then
                 InParms.NumRows = k
-                PlotWriter2.WritePlot(InParms, Invec, _metaFileCount, _metaFileNames, _plotDefinitions(_plotIndex).Txt(0), _panel)
+                PlotWriter2.WritePlot(InParms, Invec, _metaFileCount, _metaFileNames, _plotDefinitions(_plotIndex).Values(0), _panel)
             End If
         End With
     End Sub
@@ -91,7 +91,7 @@ Partial Friend NotInheritable Class PlotReportBuilder
             .DataLabelVar = 1
             .Formtype = FENBEFEN.Enums._FormType.ScatPlotFrm1
 
-            .EditInteractive = CInt(_plotDefinitions(_plotGroupIndex).Txt(0))
+            .EditInteractive = CInt(_plotDefinitions(_plotGroupIndex).Values(0))
             .Overlay = 0
             .NumGroups = _dataSet.Channels
             .NumRows = _dataSet.Mode
@@ -158,7 +158,7 @@ Partial Friend NotInheritable Class PlotReportBuilder
             ' points. If no row has a positive SE, no plot is written.
             If k > 0 Then
                 InParms.NumRows = k
-                PlotWriter2.WritePlot(InParms, Invec, _metaFileCount, _metaFileNames, _plotDefinitions(_plotIndex).Txt(0), _panel)
+                PlotWriter2.WritePlot(InParms, Invec, _metaFileCount, _metaFileNames, _plotDefinitions(_plotIndex).Values(0), _panel)
             End If
         End With
     End Sub

@@ -22,7 +22,7 @@ Partial Friend NotInheritable Class PlotReportWriter
         With inputParms
             .DataLabelVar = 0
             .Formtype = FENBEFEN.Enums._FormType.ScatPlotFrm1
-            .EditInteractive = CInt(_axisSettings(_plotIndex).PlotArguments(0))
+            .EditInteractive = CInt(_axisSettings(_plotIndex).Values(0))
             .Overlay = 0
             .NumGroups = SessionConfig.Channels
             .NumRows = SessionConfig.Mode
@@ -84,7 +84,7 @@ Partial Friend NotInheritable Class PlotReportWriter
                 ' The writer is given the kept count rather than Mode, so it reads only the filled
                 ' entries.
                 inputParms.NumRows = NumRowsOk
-                PlotWriter2.WritePlot(inputParms, plotArray, _metaFileIndex, _metaFileNames, _axisSettings(_scatterSpecIndex).PlotArguments(0), _panelForm)
+                PlotWriter2.WritePlot(inputParms, plotArray, _metaFileIndex, _metaFileNames, _axisSettings(_scatterSpecIndex).Values(0), _panelForm)
             End If
         End With
     End Sub
@@ -110,7 +110,7 @@ Partial Friend NotInheritable Class PlotReportWriter
         With inputParms
             .DataLabelVar = 1
             .Formtype = FENBEFEN.Enums._FormType.ScatPlotFrm1
-            .EditInteractive = CInt(_axisSettings(_plotIndex).PlotArguments(0))
+            .EditInteractive = CInt(_axisSettings(_plotIndex).Values(0))
             .Overlay = 0
             .NumGroups = SessionConfig.Channels
             .NumRows = SessionConfig.Mode
@@ -175,7 +175,7 @@ Partial Friend NotInheritable Class PlotReportWriter
             ' If every row has a non-positive standard error, no plot is written.
             If NumRowsOk > 0 Then
                 inputParms.NumRows = NumRowsOk
-                PlotWriter2.WritePlot(inputParms, plotArray, _metaFileIndex, _metaFileNames, _axisSettings(_scatterSpecIndex).PlotArguments(0), _panelForm)
+                PlotWriter2.WritePlot(inputParms, plotArray, _metaFileIndex, _metaFileNames, _axisSettings(_scatterSpecIndex).Values(0), _panelForm)
             End If
         End With
     End Sub

@@ -17,12 +17,12 @@ Partial Friend NotInheritable Class RegressionReport2
         _analysis.Press = 0.0
         ' Starting at the missing marker means the first residual adds no squared difference.
         _previousYValue = -1.7E+308
-        If _optionItems(230).ResultOptions(0) > 0 Then
+        If _optionItems(230).Values(0) > 0 Then
             _analysis.DfBetasFlag = 1
             ' The DfBetas matrix is allocated only in mode 1, so only that mode may write into it.
             ReDim _dfBetasMatrix(_analysis.Nobs, _analysis.MC)
         Else
-            If _optionItems(260).ResultOptions(0) <> 0 And _optionItems(241).ResultOptions(0) <> 0 Then
+            If _optionItems(260).Values(0) <> 0 And _optionItems(241).Values(0) <> 0 Then
                 _analysis.DfBetasFlag = 2
             Else
                 _analysis.DfBetasFlag = 0

@@ -10,9 +10,9 @@ Namespace Reporting
             Dim SpFrmData As ScatterPlots.SpInParmsType
 
             SpFrmData.Formtype = FENBEFEN.Enums._FormType.ScatPlotFrm1
-            SpFrmData.VariableLabels = CType(_optionItems(VarLabelItem).C(0), Integer)
+            SpFrmData.VariableLabels = CType(_optionItems(VarLabelItem).Values(0), Integer)
 
-            SpFrmData.EditInteractive = CType(_optionItems(Shape).C(0), Integer)
+            SpFrmData.EditInteractive = CType(_optionItems(Shape).Values(0), Integer)
             SpFrmData.PlotSubType = _optionItems(G).PlotSubType
             SpFrmData.ShowRadiusPct = _optionItems(G).ShowRadiusPct 'True/False
             SpFrmData.ShowAlpha = _optionItems(G).ShowAlpha 'True/False
@@ -203,7 +203,7 @@ Namespace Reporting
                 ' Shrinks the row count to the filled entries so the plot writer ignores unused
                 ' slots. When no point was made, nothing is written.
                 SpFrmData.NumRows = NumArray
-                Call PlotWriter2.WritePlot(SpFrmData, XArray, _sectionCount, _headerTexts, _optionItems(G).C(0), _
+                Call PlotWriter2.WritePlot(SpFrmData, XArray, _sectionCount, _headerTexts, _optionItems(G).Values(0), _
                 _panelForm)
             End If 'NumArray>0
         End Sub

@@ -177,7 +177,7 @@ Partial Friend NotInheritable Class RegressionReport4
             End If
         Next SampleCount
 
-        If RangeDescriptors(156).CachedSelection(0) <> 0 Then
+        If RangeDescriptors(156).Values(0) <> 0 Then
             _regression.Loess.N = CInt(_regression.N)
             ' The span is Int(Frac*N)+1, clamped to at least 3 and then to at most N. For example,
             ' Frac 0.5 with N 20 gives 11, and N 2 gives 2 because the upper clamp is applied

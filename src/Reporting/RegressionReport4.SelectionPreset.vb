@@ -13,14 +13,14 @@ Partial Friend NotInheritable Class RegressionReport4
         d.NOh = Len(NOHStr) / 5
         ' Only entries 1 to NOh are filled, and entry 0 stays unused.
         ReDim d.Oh(d.NOh)
-        d.AllRows = CInt(GetType(Math).InvokeMember(StringTable.GetString(180515), System.Reflection.BindingFlags.InvokeMethod Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.Static, Nothing, Nothing, New Object() {ckcol(15).cl(0)}))
+        d.AllRows = CInt(GetType(Math).InvokeMember(StringTable.GetString(180515), System.Reflection.BindingFlags.InvokeMethod Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.Static, Nothing, Nothing, New Object() {ckcol(15).Values(0)}))
 
 
         For k = 1 To d.NOh
             ni = Val(Mid(NOHStr, (k - 1) * 5 + 1, 4))
             ' The sign records the option's prior state (negative means it was off), and later
             ' loops use Math.Abs to recover the index.
-            If ckcol(ni).cl(0) = 0 Then
+            If ckcol(ni).Values(0) = 0 Then
                 d.Oh(k) = -ni
             Else
                 d.Oh(k) = ni
@@ -31,57 +31,57 @@ Partial Friend NotInheritable Class RegressionReport4
         ' Option 27 picks the preset. Case 1 switches every listed option on. Cases 2 to 4 switch
         ' them all off, then turn on their own set. Any other value leaves the options as they
         ' are.
-        Select Case ckcol(27).cl(0)
+        Select Case ckcol(27).Values(0)
             Case 1
                 For k = 1 To d.NOh
-                    ckcol(Math.Abs(d.Oh(k))).cl(0) = 1
+                    ckcol(Math.Abs(d.Oh(k))).Values(0) = 1
                 Next
             Case 2
                 'variables
                 For k = 1 To d.NOh
-                    ckcol(Math.Abs(d.Oh(k))).cl(0) = 0
+                    ckcol(Math.Abs(d.Oh(k))).Values(0) = 0
                 Next
                 'heading 
-                ckcol(16).cl(0) = 1
-                ckcol(41).cl(0) = 1
-                ckcol(21).cl(0) = 1
-                ckcol(42).cl(0) = 1
-                ckcol(30).cl(0) = 1
-                ckcol(31).cl(0) = 1
+                ckcol(16).Values(0) = 1
+                ckcol(41).Values(0) = 1
+                ckcol(21).Values(0) = 1
+                ckcol(42).Values(0) = 1
+                ckcol(30).Values(0) = 1
+                ckcol(31).Values(0) = 1
                 'randomnes test off
                 d.AllRows = 0
                 d.NRandTest = 0
             Case 3
                 For k = 1 To d.NOh
-                    ckcol(Math.Abs(d.Oh(k))).cl(0) = 0
+                    ckcol(Math.Abs(d.Oh(k))).Values(0) = 0
                 Next
                 'heading 
-                ckcol(16).cl(0) = 1
-                ckcol(41).cl(0) = 1
-                ckcol(17).cl(0) = 1
-                ckcol(18).cl(0) = 1
-                ckcol(21).cl(0) = 1
-                ckcol(22).cl(0) = 1
-                ckcol(23).cl(0) = 1
-                ckcol(35).cl(0) = 1
-                ckcol(42).cl(0) = 1
+                ckcol(16).Values(0) = 1
+                ckcol(41).Values(0) = 1
+                ckcol(17).Values(0) = 1
+                ckcol(18).Values(0) = 1
+                ckcol(21).Values(0) = 1
+                ckcol(22).Values(0) = 1
+                ckcol(23).Values(0) = 1
+                ckcol(35).Values(0) = 1
+                ckcol(42).Values(0) = 1
             Case 4
                 For k = 1 To d.NOh
-                    ckcol(Math.Abs(d.Oh(k))).cl(0) = 0
+                    ckcol(Math.Abs(d.Oh(k))).Values(0) = 0
                 Next
                 'heading 
-                ckcol(16).cl(0) = 1
-                ckcol(41).cl(0) = 1
-                ckcol(21).cl(0) = 1
-                ckcol(23).cl(0) = 1
-                ckcol(35).cl(0) = 1
-                ckcol(36).cl(0) = 1
-                ckcol(37).cl(0) = 1
-                ckcol(40).cl(0) = 1
-                ckcol(42).cl(0) = 1
-                ckcol(43).cl(0) = 1
-                ckcol(47).cl(0) = 1
-                ckcol(48).cl(0) = 1
+                ckcol(16).Values(0) = 1
+                ckcol(41).Values(0) = 1
+                ckcol(21).Values(0) = 1
+                ckcol(23).Values(0) = 1
+                ckcol(35).Values(0) = 1
+                ckcol(36).Values(0) = 1
+                ckcol(37).Values(0) = 1
+                ckcol(40).Values(0) = 1
+                ckcol(42).Values(0) = 1
+                ckcol(43).Values(0) = 1
+                ckcol(47).Values(0) = 1
+                ckcol(48).Values(0) = 1
 
 
         End Select

@@ -41,17 +41,17 @@ Partial Friend NotInheritable Class ReportBuilder14
 
         ' Reset before the sections run so page breaks start fresh for this report.
         ReportSettings.PageLayout.PageBreakFlag = 0
-        If _annotationItems(257).Flags(0) <> 0 Then BuildReport()
-        If _annotationItems(212).Flags(0) <> 0 Then BuildSummaryPage()
-        If _annotationItems(213).Flags(0) <> 0 Then WriteCorrelationTable()
+        If _annotationItems(257).Values(0) <> 0 Then BuildReport()
+        If _annotationItems(212).Values(0) <> 0 Then BuildSummaryPage()
+        If _annotationItems(213).Values(0) <> 0 Then WriteCorrelationTable()
 
         ' These two sections need Flags(0) to equal exactly 1 and a nonzero SSType. The other
         ' switches accept any nonzero flag.
-        If _annotationItems(198).Flags(0) = 1 And _model.SSType <> 0 Then WriteSumOfSquaresSection()
-        If _annotationItems(199).Flags(0) = 1 And _model.SSType <> 0 Then WriteDetailSection()
-        If _annotationItems(214).Flags(0) <> 0 Then BuildFirstTable()
-        If _annotationItems(215).Flags(0) <> 0 Then WriteCoefficients()
-        If _annotationItems(242).Flags(0) <> 0 Then WriteNotesSection()
+        If _annotationItems(198).Values(0) = 1 And _model.SSType <> 0 Then WriteSumOfSquaresSection()
+        If _annotationItems(199).Values(0) = 1 And _model.SSType <> 0 Then WriteDetailSection()
+        If _annotationItems(214).Values(0) <> 0 Then BuildFirstTable()
+        If _annotationItems(215).Values(0) <> 0 Then WriteCoefficients()
+        If _annotationItems(242).Values(0) <> 0 Then WriteNotesSection()
 
         ' Print Data Summary
         WriteReport()
@@ -65,71 +65,71 @@ Partial Friend NotInheritable Class ReportBuilder14
             PrintAlphaTable()
         End If
 
-        If _annotationItems(216).Flags(0) <> 0 Then PopulateMainSection()
-        If _annotationItems(288).Flags(0) <> 0 Then FillAnovaReport()
+        If _annotationItems(216).Values(0) <> 0 Then PopulateMainSection()
+        If _annotationItems(288).Values(0) <> 0 Then FillAnovaReport()
 
-        If _annotationItems(258).Flags(0) <> 0 Then PopulateSecondarySection()
-        If _annotationItems(255).Flags(0) <> 0 Then PopulateReport()
-        If _annotationItems(256).Flags(0) <> 0 Then WriteSerialCorrelation()
+        If _annotationItems(258).Values(0) <> 0 Then PopulateSecondarySection()
+        If _annotationItems(255).Values(0) <> 0 Then PopulateReport()
+        If _annotationItems(256).Values(0) <> 0 Then WriteSerialCorrelation()
 
-        If _annotationItems(217).Flags(0) <> 0 Then WriteSecondTable()
+        If _annotationItems(217).Values(0) <> 0 Then WriteSecondTable()
         ' Printed only when Mdl.NoInt is 0.
-        If _annotationItems(218).Flags(0) <> 0 And _model.Mdl.NoInt = 0 Then WriteModelStatistics()
-        If _annotationItems(219).Flags(0) <> 0 Then FillReport()
-        If _annotationItems(220).Flags(0) <> 0 Then WriteFirstTable()
+        If _annotationItems(218).Values(0) <> 0 And _model.Mdl.NoInt = 0 Then WriteModelStatistics()
+        If _annotationItems(219).Values(0) <> 0 Then FillReport()
+        If _annotationItems(220).Values(0) <> 0 Then WriteFirstTable()
 
-        If _annotationItems(225).Flags(0) <> 0 Then BuildLayout()
+        If _annotationItems(225).Values(0) <> 0 Then BuildLayout()
 
         ' Residual data is prepared once if any of the four residual pages is on, before any of
         ' them prints.
-        If _annotationItems(226).Flags(0) <> 0 Or
-            _annotationItems(227).Flags(0) <> 0 Or
-            _annotationItems(228).Flags(0) <> 0 Or
-            _annotationItems(229).Flags(0) <> 0 Then RegressionSolver.ComputeCollinearityEigen(_model)
+        If _annotationItems(226).Values(0) <> 0 Or
+            _annotationItems(227).Values(0) <> 0 Or
+            _annotationItems(228).Values(0) <> 0 Or
+            _annotationItems(229).Values(0) <> 0 Then RegressionSolver.ComputeCollinearityEigen(_model)
 
-        If _annotationItems(226).Flags(0) <> 0 Then
+        If _annotationItems(226).Values(0) <> 0 Then
             ' ReportKind selects variant 1 or 2 of the shared builders and must be set before each
             ' call.
             ReportKind = 1
             BuildCorrectionReport()
         End If
-        If _annotationItems(227).Flags(0) <> 0 Then
+        If _annotationItems(227).Values(0) <> 0 Then
             ReportKind = 1
             BuildCorrelationPage()
         End If
-        If _annotationItems(228).Flags(0) <> 0 Then
+        If _annotationItems(228).Values(0) <> 0 Then
             ReportKind = 2
             BuildCorrectionReport()
         End If
-        If _annotationItems(229).Flags(0) <> 0 Then
+        If _annotationItems(229).Values(0) <> 0 Then
             ReportKind = 2
             BuildCorrelationPage()
         End If
 
         If _model.Rob.Active <> 0 Then
             ' This influence variant (count 5) is printed only when Rob.Active is nonzero.
-            If _annotationItems(113).Flags(0) <> 0 Then
+            If _annotationItems(113).Values(0) <> 0 Then
                 _observationCount = 5
                 WriteInfluenceReport()
             End If
         End If
-        If _annotationItems(221).Flags(0) <> 0 Then
+        If _annotationItems(221).Values(0) <> 0 Then
             _observationCount = 1
             WriteInfluenceReport()
         End If
-        If _annotationItems(222).Flags(0) <> 0 Then
+        If _annotationItems(222).Values(0) <> 0 Then
             _observationCount = 2
             WriteInfluenceReport()
         End If
-        If _annotationItems(223).Flags(0) <> 0 Then
+        If _annotationItems(223).Values(0) <> 0 Then
             _observationCount = 3
             WriteInfluenceReport()
         End If
-        If _annotationItems(224).Flags(0) <> 0 Then
+        If _annotationItems(224).Values(0) <> 0 Then
             _observationCount = 4
             WriteInfluenceReport()
         End If
-        If _annotationItems(230).Flags(0) <> 0 Then WriteObservationsTable()
+        If _annotationItems(230).Values(0) <> 0 Then WriteObservationsTable()
 
 
         ' Kept output columns are resolved only when _columnSpan is positive.
@@ -141,7 +141,7 @@ Partial Friend NotInheritable Class ReportBuilder14
 
     End Sub
     Private Sub LoadRowTable(ByRef MR As BootSettings.MRType, ByRef ColorP() As ReportTypes.CellRecord)
-        MR.AllRows = CInt(ColorP(106).Flags(0))
+        MR.AllRows = CInt(ColorP(106).Values(0))
         Dim RowNums As String
         RowNums = StringTable.GetString(1163005)
         RowNums = RowNums + StringTable.GetString(1163110)
@@ -156,13 +156,13 @@ Partial Friend NotInheritable Class ReportBuilder14
             TempVal = CInt(Val(Mid(RowNums, (i - 1) * 4 + 1, 4)))
             ' The sign carries the switch state: a negative entry marks a row result that is
             ' turned off.
-            If ColorP(TempVal).Flags(0) = 0 Then
+            If ColorP(TempVal).Values(0) = 0 Then
                 MR.Oh(i) = -TempVal
             Else
                 MR.Oh(i) = TempVal
             End If
         Next i
-        MR.ShowAOVD = CInt(ColorP(288).Flags(0))
+        MR.ShowAOVD = CInt(ColorP(288).Values(0))
     End Sub
 End Class
 End Namespace

@@ -24,8 +24,8 @@ Partial Friend NotInheritable Class ReportBuilder22
 		
         ' CInt converts the text of Tx(0), so these cells must hold numeric text or the conversion
         ' throws.
-        s.VariableLabels = CInt(_controlItems(j).Tx(0))
-        s.EditInteractive = CInt(_controlItems(i).Tx(0))
+        s.VariableLabels = CInt(_controlItems(j).Values(0))
+        s.EditInteractive = CInt(_controlItems(i).Values(0))
 
         s.PlotSubType = _controlItems(g).PlotSubType
         s.ShowRadiusPct = _controlItems(g).ShowRadiusPct
@@ -284,7 +284,7 @@ Partial Friend NotInheritable Class ReportBuilder22
         '------
         If n > 0 Then
             s.NumRows = n
-            Call PlotWriter2.WritePlot(s, o, _rowsPerPage, _groupNames, _controlItems(g).Tx(0), _panelForm)
+            Call PlotWriter2.WritePlot(s, o, _rowsPerPage, _groupNames, _controlItems(g).Values(0), _panelForm)
         End If
 		
     End Sub

@@ -82,13 +82,13 @@ Namespace Reporting
 
 		Private Sub AppendNotes()
 			PictureCount = 0
-			If _controlItems(3).VRow(0) <> 0 Then
+			If _controlItems(3).Values(0) <> 0 Then
 				If Results.BT.Active <> 0.0 Then
 					' Coefficient 0 is the intercept, plotted only when the model has one.
-					If Results.Mdl.NoInt = 0 Then PlotRenderer.CreateHistogram("", _controlItems(270).VRow(0), _controlItems(271).VRow(0), _controlItems(270).Cw, PictureCount, Headers, Results.BT.Nb, Results.BT.MRB.B(0).X, StringTable.GetString(39112), StringTable.GetString(1163377), _panelForm)
+					If Results.Mdl.NoInt = 0 Then PlotRenderer.CreateHistogram("", _controlItems(270).Values(0), _controlItems(271).Values(0), _controlItems(270).Cw, PictureCount, Headers, Results.BT.Nb, Results.BT.MRB.B(0).X, StringTable.GetString(39112), StringTable.GetString(1163377), _panelForm)
 					For RowIndex = 1 To Results.NAX
 						_rowIndex = Results.i(RowIndex)
-						PlotRenderer.CreateHistogram("", _controlItems(270).VRow(0), _controlItems(271).VRow(0), _controlItems(270).Cw, PictureCount, Headers, Results.BT.Nb, Results.BT.MRB.B(_rowIndex).X, StringTable.GetString(39112), StringTable.GetString(1163406) & Results.Mdl.XLab(_rowIndex) & StringTable.GetString(36888), _panelForm)
+						PlotRenderer.CreateHistogram("", _controlItems(270).Values(0), _controlItems(271).Values(0), _controlItems(270).Cw, PictureCount, Headers, Results.BT.Nb, Results.BT.MRB.B(_rowIndex).X, StringTable.GetString(39112), StringTable.GetString(1163406) & Results.Mdl.XLab(_rowIndex) & StringTable.GetString(36888), _panelForm)
 					Next RowIndex
 				End If
 			End If

@@ -27,7 +27,7 @@ Namespace Reporting
             ReportSettings.PageLayout.OutputWidth = 8 + ColumnOffset
             ' A nonzero transform flag on control item 242 widens the output by 2 beyond the base
             ' of 8 plus ColumnOffset.
-            If _controlItems(242).VarTransform(0) <> 0 Then ReportSettings.PageLayout.OutputWidth += 2
+            If _controlItems(242).Values(0) <> 0 Then ReportSettings.PageLayout.OutputWidth += 2
             LinesOnPage = 0
             ' Error degrees of freedom are copied into df before any row is formatted.
             Results.df = Results.DFe

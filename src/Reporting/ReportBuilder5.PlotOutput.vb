@@ -12,8 +12,8 @@ Namespace Reporting
 
 
             S.Formtype = FENBEFEN.Enums._FormType.ScatPlotFrm1
-            S.VariableLabels = CInt(_dataRows(xp).Col(0))
-            S.EditInteractive = CInt(_dataRows(yp).Col(0))
+            S.VariableLabels = CInt(_dataRows(xp).Values(0))
+            S.EditInteractive = CInt(_dataRows(yp).Values(0))
             S.PlotSubType = _dataRows(k).PlotSubType
             S.ShowRadiusPct = _dataRows(k).ShowRadiusPct
             S.ShowAlpha = _dataRows(k).ShowAlpha
@@ -286,7 +286,7 @@ Namespace Reporting
                 S.NumRows = m
                 ' _dataRows(k).Col(0) is passed to the writer along with the plot settings taken
                 ' from row k above.
-                Call PlotWriter2.PlotScatter(S, PlotArray, _lastColumn, _outputLabels, _dataRows(k).Col(0), _panelForm)
+                Call PlotWriter2.PlotScatter(S, PlotArray, _lastColumn, _outputLabels, _dataRows(k).Values(0), _panelForm)
             End If
         End Sub
 

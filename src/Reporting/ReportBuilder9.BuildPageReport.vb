@@ -20,20 +20,20 @@ Partial Friend NotInheritable Class ReportBuilder9
         On Error GoTo ProcErr
         InitializeRulers()
         ValueTools.LoadStrings(procNo, Labels06)
-		Text19 = CStr(Entries(24).EV(0))
+		Text19 = CStr(Entries(24).Values(0))
 		ProgressReporter.DoEvents()
-		ControlChartRules.ParseSampleText(Entries(23).EV(0), Number115, Real35)
-		ControlChartRules.ParseSampleText(Entries(3).EV(0), Number115, Real34)
+		ControlChartRules.ParseSampleText(Entries(23).Values(0), Number115, Real35)
+		ControlChartRules.ParseSampleText(Entries(3).Values(0), Number115, Real34)
 
-        ControlChartRules.ParseSampleText(Entries(4).EV(0), Number114, Real33)
+        ControlChartRules.ParseSampleText(Entries(4).Values(0), Number114, Real33)
 		' Real32 is the absolute gap between the values from entries 4 and 3, e.g. 4 and 10 give
 		' 6.
 		Real32 = Math.Abs(Real33 - Real34)
-        ControlChartRules.ParseSampleText(Entries(5).EV(0), Number113, Real31)
-		Number112 = CInt(Entries(13).EV(0))
-		Number111 = CInt(Entries(14).EV(0))
+        ControlChartRules.ParseSampleText(Entries(5).Values(0), Number113, Real31)
+		Number112 = CInt(Entries(13).Values(0))
+		Number111 = CInt(Entries(14).Values(0))
 		ReDim Indices03(0)
-        SpecParser.ParseIndexList(1, Entries(1).EV(0), ReportSettings.SheetColumnCount, Number110, Indices03, False, "")
+        SpecParser.ParseIndexList(1, Entries(1).Values(0), ReportSettings.SheetColumnCount, Number110, Indices03, False, "")
 		ColumnWriter.LoadFactors(Factors03, 6, 0, Number109, Entries)
 		Number117 = 0
 
@@ -100,20 +100,20 @@ Partial Friend NotInheritable Class ReportBuilder9
         CurrentItem.FactorCount = 2
         Number106 = 0
         Text14 = StringTable.GetString(638103)
-        Number105 = CInt(Entries(20).EV(0))
-        Number104 = CInt(Entries(30).EV(0))
-        Number121 = CInt(Entries(37).EV(0))
-        Number103 = CInt(Entries(50).EV(0))
-        Number123 = CInt(Entries(57).EV(0))
-        Number102 = CInt(Entries(40).EV(0))
-        Number122 = CInt(Entries(47).EV(0))
-        IntegerValue101 = CInt(Entries(19).EV(0))
-        Number100 = CInt(Entries(18).EV(0))
-        Number99 = CInt(Entries(16).EV(0))
-        Number98 = CInt(Entries(17).EV(0))
-        Number97 = CInt(Entries(15).EV(0))
-        Number96 = CInt(Entries(21).EV(0))
-        Number95 = CInt(Entries(8).EV(0))
+        Number105 = CInt(Entries(20).Values(0))
+        Number104 = CInt(Entries(30).Values(0))
+        Number121 = CInt(Entries(37).Values(0))
+        Number103 = CInt(Entries(50).Values(0))
+        Number123 = CInt(Entries(57).Values(0))
+        Number102 = CInt(Entries(40).Values(0))
+        Number122 = CInt(Entries(47).Values(0))
+        IntegerValue101 = CInt(Entries(19).Values(0))
+        Number100 = CInt(Entries(18).Values(0))
+        Number99 = CInt(Entries(16).Values(0))
+        Number98 = CInt(Entries(17).Values(0))
+        Number97 = CInt(Entries(15).Values(0))
+        Number96 = CInt(Entries(21).Values(0))
+        Number95 = CInt(Entries(8).Values(0))
         ' Entry 8 equal to 1 maps to 0, and any other value maps to 2, which picks the text used
         ' for unselected columns below.
         If Number95 = 1 Then Number95 = 0 Else Number95 = 2
@@ -123,7 +123,7 @@ Partial Friend NotInheritable Class ReportBuilder9
         ' Entries 9 to 12 hold four column choices. 0 means not selected, and a value n gives the
         ' label for column index n-1.
         For Number93 = 1 To Number94
-            Number116 = CInt(Entries(8 + Number93).EV(0))
+            Number116 = CInt(Entries(8 + Number93).Values(0))
 
             Select Case Number116
                 Case 0 'Not Selected
@@ -149,7 +149,7 @@ Partial Friend NotInheritable Class ReportBuilder9
             GoTo ShowMessage
         End If
         ' Entry 7 is a percentage, e.g. 5 gives 0.95.
-        Real30 = 1 - MathHelper.ReadDouble(Entries(7).EV(0)) / 100.0
+        Real30 = 1 - MathHelper.ReadDouble(Entries(7).Values(0)) / 100.0
 
         Text13 = Format(Real30, StringTable.GetString(896363))
         _factors(2).Fixed = 1

@@ -85,8 +85,8 @@ Partial Module ReportTypes
     ''' One control of a procedure's settings panel, as read from the layout file by
     ''' ButtonMetrics and edited on the panel. Values holds the control's current value(s), indexes 0
     ''' to ValueCount; they are Variants, text or numbers as the control gives them. The analyses read
-    ''' the same values under many names (ParagraphValues, ThisPart, Opts, ...), so each of those names
-    ''' returns Values itself; likewise ResidualRecord returns Defaults and ControlTypes returns Kinds.
+    ''' the same values under several names (ParagraphValues, OptionVal, Opts, ...), so each of those names
+    ''' returns Values itself; likewise ControlTypes returns Kinds.
     ''' </summary>
     Public Structure CellRecord
         Public ActionCount As Integer
@@ -212,46 +212,6 @@ Partial Module ReportTypes
                 Return Values
             End Get
         End Property
-        Public ReadOnly Property C As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property CachedSelection As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property Channel As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property cl As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property Cmd As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property Col As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property ColAssign As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property ColData As Object()
-            Get
-                Return Values
-            End Get
-        End Property
         Public ReadOnly Property ControlTypes As Integer()
             Get
                 Return Kinds
@@ -262,52 +222,12 @@ Partial Module ReportTypes
                 Return Values
             End Get
         End Property
-        Public ReadOnly Property DataA As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property EditInteractive As Object()
-            Get
-                Return Values
-            End Get
-        End Property
         Public ReadOnly Property Entries As Object()
             Get
                 Return Values
             End Get
         End Property
-        Public ReadOnly Property EV As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property Flags As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property GraphInfo As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property Head As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property iArray As Object()
-            Get
-                Return Values
-            End Get
-        End Property
         Public ReadOnly Property InitValues As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property ItemResult As Object()
             Get
                 Return Values
             End Get
@@ -322,32 +242,12 @@ Partial Module ReportTypes
                 Return Values
             End Get
         End Property
-        Public ReadOnly Property Mat As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property Matrix As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property Op As Object()
-            Get
-                Return Values
-            End Get
-        End Property
         Public ReadOnly Property OptionVal As Object()
             Get
                 Return Values
             End Get
         End Property
         Public ReadOnly Property Opts As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property Pan As Object()
             Get
                 Return Values
             End Get
@@ -367,47 +267,7 @@ Partial Module ReportTypes
                 Return Values
             End Get
         End Property
-        Public ReadOnly Property PlotArguments As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property QCListsData As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property ResidualRecord As Object()
-            Get
-                Return Defaults
-            End Get
-        End Property
-        Public ReadOnly Property ResultOptions As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property SparedParms As Object()
-            Get
-                Return Values
-            End Get
-        End Property
         Public ReadOnly Property stvalue As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property ThisPart As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property Tx As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property Txt As Object()
             Get
                 Return Values
             End Get
@@ -432,22 +292,7 @@ Partial Module ReportTypes
                 Return Values
             End Get
         End Property
-        Public ReadOnly Property VarTransform As Object()
-            Get
-                Return Values
-            End Get
-        End Property
         Public ReadOnly Property VarValue As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property Vector As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property VRow As Object()
             Get
                 Return Values
             End Get

@@ -32,7 +32,7 @@ Namespace Reporting
             For G = 1 To 2
                 InSparr.Formtype = FENBEFEN.Enums._FormType.ScatPlotFrm1
                 InSparr.VariableLabels = _variableLabels
-                InSparr.EditInteractive = CInt(GridCells(44).Pan(0))
+                InSparr.EditInteractive = CInt(GridCells(44).Values(0))
                 InSparr.Overlay = 0 ''<<<<<<<<<<<<<<<<<<<<<< no overlay
                 InSparr.NumGroups = GroupCnt(G)
                 ' Each point is its own group, so GroupName is filled from index 1 up to GC.
@@ -101,7 +101,7 @@ Namespace Reporting
                 ' A group with no points writes no panel.
                 If Median > 0 Then
                     InSparr.NumRows = CInt(Median)
-                    PlotWriter2.WritePlot(InSparr, APLT, _sectionCount, _sectionTitles, GridCells(43).Pan(0), ActivePanel)
+                    PlotWriter2.WritePlot(InSparr, APLT, _sectionCount, _sectionTitles, GridCells(43).Values(0), ActivePanel)
                 End If
             Next
             If _sectionCount > 0 Then

@@ -9,7 +9,7 @@ Private Sub BuildScatterPlot()
     'Populate the labels
     InDat.Formtype = FENBEFEN.Enums._FormType.ScatPlotFrm1
     InDat.VariableLabels = _variableLabels
-    InDat.EditInteractive = CInt(GridCells(35).GraphInfo(0))
+    InDat.EditInteractive = CInt(GridCells(35).Values(0))
     InDat.Overlay = 0
     InDat.NumGroups = 2
     ' Slot 0 is unused; group names go in 1 and 2.
@@ -81,7 +81,7 @@ Private Sub BuildScatterPlot()
 
     ' _sectionCount is reset to 0 just before this call, so a count left over from an earlier plot
     ' cannot trigger section settings.
-    Call PlotWriter2.WritePlot(InDat, ArrPt, _sectionCount, _sectionTitles, GridCells(34).GraphInfo(0), ActivePanel)
+    Call PlotWriter2.WritePlot(InDat, ArrPt, _sectionCount, _sectionTitles, GridCells(34).Values(0), ActivePanel)
 
     ' Section settings are resolved only when the plot produced at least one section.
     If _sectionCount > 0 Then
@@ -121,7 +121,7 @@ Private Sub BuildProbabilityPlot()
 
     InDat.Formtype = FENBEFEN.Enums._FormType.ProbPlotFrm
     InDat.VariableLabels = _variableLabels
-    InDat.EditInteractive = CInt(GridCells(74).GraphInfo(0))
+    InDat.EditInteractive = CInt(GridCells(74).Values(0))
     InDat.Overlay = 0
     InDat.PlotSubType = GridCells(PlotIndex).PlotSubType
     InDat.ShowRadiusPct = GridCells(PlotIndex).ShowRadiusPct
@@ -205,7 +205,7 @@ Private Sub BuildProbabilityPlot()
     ' section is written.
     If Median > 0 Then
         InDat.NumRows = CInt(Median)
-        Call ProbPlotBuilder.PlotNormalProbabilityPlot(InDat, ArrPt, _sectionCount, _sectionTitles, GridCells(PlotIndex).GraphInfo(0), GridCells(PlotIndex).PlotSubType, ActivePanel)
+        Call ProbPlotBuilder.PlotNormalProbabilityPlot(InDat, ArrPt, _sectionCount, _sectionTitles, GridCells(PlotIndex).Values(0), GridCells(PlotIndex).PlotSubType, ActivePanel)
     End If
 
     If _sectionCount > 0 Then

@@ -13,10 +13,10 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
         PendingCount = 189
         ' Number of evenly spaced points used to draw the fitted line; it must be at least 2 for
         ' the step computed below.
-        Iterations = CInt(Plots(38).ItemResult(0))
+        Iterations = CInt(Plots(38).Values(0))
         d.Formtype = FENBEFEN.Enums._FormType.ScatPlotFrm1
         d.VariableLabels = LeftPad
-        d.EditInteractive = Plots(PendingCount).ItemResult(0)
+        d.EditInteractive = Plots(PendingCount).Values(0)
         d.Overlay = 0
         d.NumGroups = 5
         ' Groups are 1-based, so index 0 stays empty. Groups 1 to 4 hold data points and group 5
@@ -161,7 +161,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
             ' NumRows is cut to the rows actually filled, so skipped data rows and unused slots
             ' are not plotted.
             d.NumRows = SeriesIndex
-            Call PlotWriter2.WritePlot(d, e, StartColumn, GroupNames, Plots(Counter).ItemResult(0), _panel)
+            Call PlotWriter2.WritePlot(d, e, StartColumn, GroupNames, Plots(Counter).Values(0), _panel)
         End If
     End Sub
 
@@ -221,7 +221,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
         d.OutMsg = StringTable.GetString(1337042) & d.Labels.X
 
         d.VariableLabels = LeftPad
-        d.EditInteractive = Plots(PendingCount).ItemResult(0)
+        d.EditInteractive = Plots(PendingCount).Values(0)
         d.PlotSubType = Plots(Counter).ItemSubType
         d.ShowRadiusPct = Plots(Counter).ShowRadiusPct
         d.ShowAlpha = Plots(Counter).ShowAlpha
@@ -267,7 +267,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
 
         If SeriesIndex > 0 Then
             d.NumRows = SeriesIndex
-            Call PlotWriter2.WritePlot(d, e, StartColumn, GroupNames, Plots(Counter).ItemResult(0), _panel)
+            Call PlotWriter2.WritePlot(d, e, StartColumn, GroupNames, Plots(Counter).Values(0), _panel)
         End If
     End Sub
 End Class

@@ -20,10 +20,10 @@ Namespace Reporting
 
             ValueTools.LoadLabels(Action, _messageTexts)
 
-            Epoch = CInt(Bands(210).Matrix(0))
-            CellWriter.ReadVariables(Bands(204).Matrix(0), 0, 0, Generation, Factors)
-            CellWriter.ReadVariables(Bands(205).Matrix(0), 0, 0, LastRow, Factors2)
-            CellWriter.ReadVariables(Bands(206).Matrix(0), 0, 0, Priority, Scores)
+            Epoch = CInt(Bands(210).Values(0))
+            CellWriter.ReadVariables(Bands(204).Values(0), 0, 0, Generation, Factors)
+            CellWriter.ReadVariables(Bands(205).Values(0), 0, 0, LastRow, Factors2)
+            CellWriter.ReadVariables(Bands(206).Values(0), 0, 0, Priority, Scores)
 
             If Generation = 0 Then
                 Prefix = _messageTexts(22)
@@ -37,7 +37,7 @@ Namespace Reporting
             For Delay = 1 To 6
                 ' Bands 190 to 195 hold column choices. Zero means no column; otherwise the
                 ' 1-based choice is passed 0-based to ColumnLabel.
-                Denominator = CInt(Bands(Delay + 189).Matrix(0))
+                Denominator = CInt(Bands(Delay + 189).Values(0))
                 Select Case Denominator
                     Case 0
                         _columnFormats(Delay) = ""
@@ -48,7 +48,7 @@ Namespace Reporting
             '-- ******************** --
 
             Numerator = 100
-            Exponent = MathHelper.ReadDouble(Bands(237).Matrix(0))
+            Exponent = MathHelper.ReadDouble(Bands(237).Values(0))
             If Exponent < 1 Then Exponent = 1
             If Exponent > LastRow - 1 Then
                 Exponent = LastRow - 1
@@ -97,33 +97,33 @@ Namespace Reporting
             Next Delay
 
             ReDim Ranks(Closes)
-            Opens = CInt(Bands(212).Matrix(0))
-            Writes = CInt(Bands(213).Matrix(0))
-            Reads = CInt(Bands(225).Matrix(0))
-            Saves = CInt(Bands(226).Matrix(0))
-            Loads = CInt(Bands(227).Matrix(0))
-            Evictions = CInt(Bands(230).Matrix(0))
-            Misses = CInt(Bands(223).Matrix(0))
-            Hits = CInt(Bands(224).Matrix(0))
-            Warnings = CInt(Bands(239).Matrix(0))
-            Errors = CInt(Bands(214).Matrix(0))
-            Checks = CInt(Bands(215).Matrix(0))
-            Attempts = CInt(Bands(216).Matrix(0))
-            Timeout = CInt(Bands(222).Matrix(0))
-            Retries = CInt(Bands(141).Matrix(0))
-            Threads = CInt(Bands(142).Matrix(0))
-            Exposure = CInt(Bands(232).Matrix(0))
-            Contrast = CInt(Bands(231).Matrix(0))
-            Gamma = CInt(Bands(233).Matrix(0))
-            Brightness = CInt(Bands(234).Matrix(0))
+            Opens = CInt(Bands(212).Values(0))
+            Writes = CInt(Bands(213).Values(0))
+            Reads = CInt(Bands(225).Values(0))
+            Saves = CInt(Bands(226).Values(0))
+            Loads = CInt(Bands(227).Values(0))
+            Evictions = CInt(Bands(230).Values(0))
+            Misses = CInt(Bands(223).Values(0))
+            Hits = CInt(Bands(224).Values(0))
+            Warnings = CInt(Bands(239).Values(0))
+            Errors = CInt(Bands(214).Values(0))
+            Checks = CInt(Bands(215).Values(0))
+            Attempts = CInt(Bands(216).Values(0))
+            Timeout = CInt(Bands(222).Values(0))
+            Retries = CInt(Bands(141).Values(0))
+            Threads = CInt(Bands(142).Values(0))
+            Exposure = CInt(Bands(232).Values(0))
+            Contrast = CInt(Bands(231).Values(0))
+            Gamma = CInt(Bands(233).Values(0))
+            Brightness = CInt(Bands(234).Values(0))
 
             ' There are 14 section lists, filled from bands 182 and 183.
             Saturation = 14
             ReDim _sectionIndexes(Saturation)
             ReDim _sectionMarks(Saturation, 1)
 
-            CellWriter.AddInteger(1, Bands(182).Matrix(0), _sectionIndexes, _sectionMarks)
-            CellWriter.AddInteger(2, Bands(183).Matrix(0), _sectionIndexes, _sectionMarks)
+            CellWriter.AddInteger(1, Bands(182).Values(0), _sectionIndexes, _sectionMarks)
+            CellWriter.AddInteger(2, Bands(183).Values(0), _sectionIndexes, _sectionMarks)
 
             ' Hue becomes -1 when any section list long enough to reach Generation has a positive
             ' mark there. It is later passed to ReserveSectionSlots.
@@ -150,7 +150,7 @@ Namespace Reporting
 
             ProgressReporter.DoEvents()
 
-            Capacity = CInt(Bands(211).Matrix(0))
+            Capacity = CInt(Bands(211).Values(0))
             ' A setting of 1 maps to 0; every other value, including 0, maps to 2.
             If Capacity = 1 Then
                 Capacity = 0
@@ -203,7 +203,7 @@ Namespace Reporting
                         TitleName = StringTable.GetString(567891) & _rowLabels(Marker)
                         ' Flags and Residuals are sorted together before each plot that uses them.
                         ArraySorter.SortValues(Flags, Residuals)
-                        PlotRenderer.CreateHistogram("", Bands(254).Matrix(0), CInt(Bands(255).Matrix(0)), Bands(254).Decimals, LabelIndex, Aliases, Flags, Residuals, SubtitleName, TitleName, _panelForm)
+                        PlotRenderer.CreateHistogram("", Bands(254).Values(0), CInt(Bands(255).Values(0)), Bands(254).Decimals, LabelIndex, Aliases, Flags, Residuals, SubtitleName, TitleName, _panelForm)
                         ProgressReporter.DoEvents()
                     End If
                     If Contrast <> 0 Then

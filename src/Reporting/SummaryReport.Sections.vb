@@ -281,8 +281,8 @@ Namespace Reporting
         Dim points() As ScatterPlots.PlotArrayType
         Dim count As Integer
         plot.Formtype = FENBEFEN.Enums._FormType.ScatPlotFrm1
-        plot.VariableLabels = CInt(Bands(label).Matrix(0))
-        plot.EditInteractive = CInt(Bands(edit).Matrix(0))
+        plot.VariableLabels = CInt(Bands(label).Values(0))
+        plot.EditInteractive = CInt(Bands(edit).Values(0))
         plot.PlotSubType = Bands(style).PlotSubType
         plot.ShowRadiusPct = Bands(style).ShowRadiusPct
         plot.ShowAlpha = Bands(style).ShowAlpha
@@ -318,7 +318,7 @@ Namespace Reporting
         Next CurrentRow
         If count > 0 Then
             plot.NumRows = count
-            PlotWriter2.WritePlot(plot, points, LabelIndex, Aliases, Bands(style).Matrix(0), _panelForm)
+            PlotWriter2.WritePlot(plot, points, LabelIndex, Aliases, Bands(style).Values(0), _panelForm)
         End If
     End Sub
 

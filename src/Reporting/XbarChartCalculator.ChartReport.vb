@@ -47,7 +47,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
                 ' Stays empty unless _resultRows(203).ColData(0) is nonzero. Labels are appended
                 ' in the order lower, target, upper, and each one is prefixed by string 50054.
                 ChartEndLabel = ""
-                If _resultRows(203).ColData(0) <> 0 Then
+                If _resultRows(203).Values(0) <> 0 Then
                     If _parameters.LowerSpecFlag Then
                         ChartEndLabel = ChartEndLabel & StringTable.GetString(50054) & _parameters.LowerSpec.ToString
                     End If
@@ -78,7 +78,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
                         ' This trims the array to the k values actually filled. If no point
                         ' qualifies, k stays 0 and the array keeps only the unused slot 0.
                         ReDim Preserve nArray(k)
-                        PlotRenderer.CreateHistogram(ChartEndLabel, _resultRows(20).ColData(0), CInt(_resultRows(21).ColData(0)), _resultRows(20).Count, Faces(2), Labels, k, nArray, StringTable.GetString(39112), StringTable.GetString(199037), _panel)
+                        PlotRenderer.CreateHistogram(ChartEndLabel, _resultRows(20).Values(0), CInt(_resultRows(21).Values(0)), _resultRows(20).Count, Faces(2), Labels, k, nArray, StringTable.GetString(39112), StringTable.GetString(199037), _panel)
 
                     Case Else
                         ' Each segment gets a freshly sized array. Only points whose Segment
@@ -113,7 +113,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
                             ReDim Preserve nArray(k)
                             ' The segment Description is appended to the histogram title, so each
                             ' segment's plot can be told apart.
-                            PlotRenderer.CreateHistogram(ChartEndLabel, _resultRows(20).ColData(0), CInt(_resultRows(21).ColData(0)), _resultRows(20).Count, Faces(2), Labels, k, nArray, StringTable.GetString(39112) & Description, StringTable.GetString(199037), _panel)
+                            PlotRenderer.CreateHistogram(ChartEndLabel, _resultRows(20).Values(0), CInt(_resultRows(21).Values(0)), _resultRows(20).Count, Faces(2), Labels, k, nArray, StringTable.GetString(39112) & Description, StringTable.GetString(199037), _panel)
                         Next _rowIndex
                 End Select
             End If

@@ -37,27 +37,27 @@ Namespace Reporting
             Call ValueTools.LoadMessages(CStyle, _messages)
 
             ' The first pass loads CalcRows and ChartRows from the same cells: 4, 5, 6 and 163.
-            _parameters.RangeChart = CInt(_resultRows(14).ThisPart(0))
-            _parameters.showCusum = CInt(_resultRows(54).ThisPart(0))
-            _parameters.CusumH = MathHelper.ReadDouble(_resultRows(121).ThisPart(0))
-            _parameters.CuSumK = MathHelper.ReadDouble(_resultRows(122).ThisPart(0))
-            _parameters.CalcRows.rowList = CStr(_resultRows(166).ThisPart(0))
-            _parameters.CuSumRestart = CInt(MathHelper.ReadDouble(_resultRows(123).ThisPart(0)))
-            _parameters.CuSumStart = CInt(MathHelper.ReadDouble(_resultRows(251).ThisPart(0)))
-            _parameters.ShowLowerLimit = CInt(_resultRows(165).ThisPart(0))
-            _parameters.shownormal = CInt(_resultRows(125).ThisPart(0))
-            _parameters.normalcount = CInt(MathHelper.ReadDouble(_resultRows(126).ThisPart(0)))
-            _parameters.showHistoSpecs = CInt(_resultRows(203).ThisPart(0))
-            _parameters.CalcRows.Method = CInt(_resultRows(4).ThisPart(0))
-            _parameters.CalcRows.FirstRow = CInt(MathHelper.ReadDouble(_resultRows(5).ThisPart(0)))
-            _parameters.CalcRows.LastRow = CInt(MathHelper.ReadDouble(_resultRows(6).ThisPart(0)))
-            _parameters.CalcRows.N = CInt(MathHelper.ReadDouble(_resultRows(163).ThisPart(0)))
-            _parameters.ChartRows.Method = CInt(_resultRows(4).ThisPart(0))
-            _parameters.ChartRows.FirstRow = CInt(MathHelper.ReadDouble(_resultRows(5).ThisPart(0)))
-            _parameters.ChartRows.LastRow = CInt(MathHelper.ReadDouble(_resultRows(6).ThisPart(0)))
-            _parameters.ChartRows.N = CInt(MathHelper.ReadDouble(_resultRows(163).ThisPart(0)))
-            _parameters.ReportSubTitle = CStr(_resultRows(42).ThisPart(0))
-            _parameters.PlotSubtitle = CStr(_resultRows(43).ThisPart(0))
+            _parameters.RangeChart = CInt(_resultRows(14).Values(0))
+            _parameters.showCusum = CInt(_resultRows(54).Values(0))
+            _parameters.CusumH = MathHelper.ReadDouble(_resultRows(121).Values(0))
+            _parameters.CuSumK = MathHelper.ReadDouble(_resultRows(122).Values(0))
+            _parameters.CalcRows.rowList = CStr(_resultRows(166).Values(0))
+            _parameters.CuSumRestart = CInt(MathHelper.ReadDouble(_resultRows(123).Values(0)))
+            _parameters.CuSumStart = CInt(MathHelper.ReadDouble(_resultRows(251).Values(0)))
+            _parameters.ShowLowerLimit = CInt(_resultRows(165).Values(0))
+            _parameters.shownormal = CInt(_resultRows(125).Values(0))
+            _parameters.normalcount = CInt(MathHelper.ReadDouble(_resultRows(126).Values(0)))
+            _parameters.showHistoSpecs = CInt(_resultRows(203).Values(0))
+            _parameters.CalcRows.Method = CInt(_resultRows(4).Values(0))
+            _parameters.CalcRows.FirstRow = CInt(MathHelper.ReadDouble(_resultRows(5).Values(0)))
+            _parameters.CalcRows.LastRow = CInt(MathHelper.ReadDouble(_resultRows(6).Values(0)))
+            _parameters.CalcRows.N = CInt(MathHelper.ReadDouble(_resultRows(163).Values(0)))
+            _parameters.ChartRows.Method = CInt(_resultRows(4).Values(0))
+            _parameters.ChartRows.FirstRow = CInt(MathHelper.ReadDouble(_resultRows(5).Values(0)))
+            _parameters.ChartRows.LastRow = CInt(MathHelper.ReadDouble(_resultRows(6).Values(0)))
+            _parameters.ChartRows.N = CInt(MathHelper.ReadDouble(_resultRows(163).Values(0)))
+            _parameters.ReportSubTitle = CStr(_resultRows(42).Values(0))
+            _parameters.PlotSubtitle = CStr(_resultRows(43).Values(0))
             ' Title stays empty unless a row-selection rule below sets it. For multi-column input,
             ' methods 0–3 never set it.
             Title = ""
@@ -65,16 +65,16 @@ Namespace Reporting
             ' Total sheet count, used as the bound for the observation counts below.
             Elements = CellWriter.GetCount()
 
-            _parameters.InputType = CInt(_resultRows(207).ThisPart(0))
+            _parameters.InputType = CInt(_resultRows(207).Values(0))
             ' Cleared because multi-column input appends to Path with &=.
             Path = ""
 
             If _parameters.InputType = 0 Then
-                _parameters.RespVar = SpecParser.ReadFirstValue(0, _resultRows(208).ThisPart(0))
+                _parameters.RespVar = SpecParser.ReadFirstValue(0, _resultRows(208).Values(0))
                 ReDim ResistanceFactors(1)
                 ' Slot 1 is read only when ReadVariables reports at least one variable. Otherwise
                 ' RespVar keeps the value from ReadFirstValue and PageNumber stays 0.
-                Call CellWriter.ReadVariables(_resultRows(208).ThisPart(0), 0, 0, Holes, ResistanceFactors)
+                Call CellWriter.ReadVariables(_resultRows(208).Values(0), 0, 0, Holes, ResistanceFactors)
 
                 PageNumber = 0
 
@@ -88,11 +88,11 @@ Namespace Reporting
                     Path = ResistanceFactors(1).VarName
 
                 End If
-                _parameters.SubgroupType = CInt(_resultRows(225).ThisPart(0))
+                _parameters.SubgroupType = CInt(_resultRows(225).Values(0))
                 If _parameters.SubgroupType = 0 Then
-                    _parameters.SubgroupVar = SpecParser.ReadFirstValue(0, _resultRows(209).ThisPart(0))
+                    _parameters.SubgroupVar = SpecParser.ReadFirstValue(0, _resultRows(209).Values(0))
                     ReDim MomentFactors(1)
-                    Call CellWriter.ReadVariables(_resultRows(209).ThisPart(0), 0, 0, Ribs, MomentFactors)
+                    Call CellWriter.ReadVariables(_resultRows(209).Values(0), 0, 0, Ribs, MomentFactors)
 
                     Copies = 0
 
@@ -109,19 +109,19 @@ Namespace Reporting
                 Else
                     ' With a fixed subgroup size, no subgroup variable is read and SubgroupVar is
                     ' left as reset.
-                    _parameters.SubgroupSize = CInt(_resultRows(211).ThisPart(0))
+                    _parameters.SubgroupSize = CInt(_resultRows(211).Values(0))
 
                 End If
             End If
             'Stage Variable Code
-            _parameters.StageType = CInt(_resultRows(239).ThisPart(0))
-            _parameters.StagesSpecType = CInt(_resultRows(240).ThisPart(0))
+            _parameters.StageType = CInt(_resultRows(239).Values(0))
+            _parameters.StagesSpecType = CInt(_resultRows(240).Values(0))
 
             If _parameters.StageType = 0 Then
                 If _parameters.CalcRows.Method = 4 Then
-                    _parameters.KeepRowsCalcOneVar = SpecParser.ReadFirstValue(0, _resultRows(217).ThisPart(0))
+                    _parameters.KeepRowsCalcOneVar = SpecParser.ReadFirstValue(0, _resultRows(217).Values(0))
                     ReDim DeadFactors(1)
-                    Call CellWriter.ReadVariables(_resultRows(217).ThisPart(0), 0, 0, Anchors, DeadFactors)
+                    Call CellWriter.ReadVariables(_resultRows(217).Values(0), 0, 0, Anchors, DeadFactors)
 
                     FirstRow = 0
 
@@ -134,14 +134,14 @@ Namespace Reporting
                         FirstRow = CellWriter.CountObservations(_parameters.KeepRowsCalcOneVar, Elements)
 
                     End If
-                    _parameters.KeepRowsCalcOneVal = CStr(_resultRows(218).ThisPart(0))
+                    _parameters.KeepRowsCalcOneVal = CStr(_resultRows(218).Values(0))
 
                 End If
 
                 If _parameters.CalcRows.Method = 5 Then
-                    _parameters.RemoveRowsCalcOneVar = SpecParser.ReadFirstValue(0, _resultRows(219).ThisPart(0))
+                    _parameters.RemoveRowsCalcOneVar = SpecParser.ReadFirstValue(0, _resultRows(219).Values(0))
                     ReDim LiveFactors(1)
-                    Call CellWriter.ReadVariables(_resultRows(219).ThisPart(0), 0, 0, Piers, LiveFactors)
+                    Call CellWriter.ReadVariables(_resultRows(219).Values(0), 0, 0, Piers, LiveFactors)
 
                     LastRow = 0
 
@@ -154,7 +154,7 @@ Namespace Reporting
                         LastRow = CellWriter.CountObservations(_parameters.RemoveRowsCalcOneVar, Elements)
 
                     End If
-                    _parameters.RemoveRowsCalcOneVal = CStr(_resultRows(220).ThisPart(0))
+                    _parameters.RemoveRowsCalcOneVal = CStr(_resultRows(220).Values(0))
 
                 End If
 
@@ -164,10 +164,10 @@ Namespace Reporting
                     Select Case (_parameters.CalcRows.Method)
                         Case 0, 1, 2, 3
                         Case 4
-                            Title = StringTable.GetString(920577) & _resultRows(217).ThisPart(0) & StringTable.GetString(920592) & _resultRows(218).ThisPart(0)
+                            Title = StringTable.GetString(920577) & _resultRows(217).Values(0) & StringTable.GetString(920592) & _resultRows(218).Values(0)
 
                         Case 5
-                            Title = StringTable.GetString(920577) & _resultRows(219).ThisPart(0) & StringTable.GetString(920609) & _resultRows(220).ThisPart(0)
+                            Title = StringTable.GetString(920577) & _resultRows(219).Values(0) & StringTable.GetString(920609) & _resultRows(220).Values(0)
 
                     End Select
                 Else
@@ -177,29 +177,29 @@ Namespace Reporting
                             Title = StringTable.GetString(986919)
 
                         Case 1
-                            Title = StringTable.GetString(986958) & _resultRows(5).ThisPart(0) & StringTable.GetString(920361) & _resultRows(6).ThisPart(0)
+                            Title = StringTable.GetString(986958) & _resultRows(5).Values(0) & StringTable.GetString(920361) & _resultRows(6).Values(0)
 
                         Case 2
-                            Title = StringTable.GetString(987009) & _resultRows(163).ThisPart(0) & StringTable.GetString(920730)
+                            Title = StringTable.GetString(987009) & _resultRows(163).Values(0) & StringTable.GetString(920730)
 
                         Case 3
-                            Title = StringTable.GetString(987070) & _resultRows(163).ThisPart(0) & StringTable.GetString(920730)
+                            Title = StringTable.GetString(987070) & _resultRows(163).Values(0) & StringTable.GetString(920730)
 
                         Case 4
-                            Title = StringTable.GetString(920577) & _resultRows(217).ThisPart(0) & StringTable.GetString(920592) & _resultRows(218).ThisPart(0)
+                            Title = StringTable.GetString(920577) & _resultRows(217).Values(0) & StringTable.GetString(920592) & _resultRows(218).Values(0)
 
                         Case 5
-                            Title = StringTable.GetString(920577) & _resultRows(219).ThisPart(0) & StringTable.GetString(920609) & _resultRows(220).ThisPart(0)
+                            Title = StringTable.GetString(920577) & _resultRows(219).Values(0) & StringTable.GetString(920609) & _resultRows(220).Values(0)
 
                     End Select
                 End If
             Else
-                _parameters.CalcRows.RowKeepMethod = CInt(_resultRows(241).ThisPart(0))
+                _parameters.CalcRows.RowKeepMethod = CInt(_resultRows(241).Values(0))
                 If _parameters.StagesSpecType = 0 Then
 
-                    _parameters.StageVar = SpecParser.ReadFirstValue(0, _resultRows(227).ThisPart(0))
+                    _parameters.StageVar = SpecParser.ReadFirstValue(0, _resultRows(227).Values(0))
                     ReDim AxialFactors(1)
-                    Call CellWriter.ReadVariables(_resultRows(227).ThisPart(0), 0, 0, Hinges, AxialFactors)
+                    Call CellWriter.ReadVariables(_resultRows(227).Values(0), 0, 0, Hinges, AxialFactors)
 
                     LineWidth = 0
 
@@ -225,9 +225,9 @@ Namespace Reporting
 
                 If _parameters.CalcRows.RowKeepMethod = 1 Then
 
-                    _parameters.KeepRowsCalcMultVar = SpecParser.ReadFirstValue(0, _resultRows(242).ThisPart(0))
+                    _parameters.KeepRowsCalcMultVar = SpecParser.ReadFirstValue(0, _resultRows(242).Values(0))
                     ReDim ThermalFactors(1)
-                    Call CellWriter.ReadVariables(_resultRows(242).ThisPart(0), 0, 0, Beams, ThermalFactors)
+                    Call CellWriter.ReadVariables(_resultRows(242).Values(0), 0, 0, Beams, ThermalFactors)
 
                     Flags = 0
 
@@ -240,16 +240,16 @@ Namespace Reporting
                         Flags = CellWriter.CountObservations(_parameters.KeepRowsCalcMultVar, Elements)
 
                     End If
-                    _parameters.KeepRowsCalcMultVal = CStr(_resultRows(243).ThisPart(0))
+                    _parameters.KeepRowsCalcMultVal = CStr(_resultRows(243).Values(0))
 
-                    Title = StringTable.GetString(920577) & _resultRows(242).ThisPart(0) & StringTable.GetString(920592) & _resultRows(243).ThisPart(0)
+                    Title = StringTable.GetString(920577) & _resultRows(242).Values(0) & StringTable.GetString(920592) & _resultRows(243).Values(0)
                 End If
 
                 If _parameters.CalcRows.RowKeepMethod = 2 Then
 
-                    _parameters.RemoveRowsCalcMultVar = SpecParser.ReadFirstValue(0, _resultRows(244).ThisPart(0))
+                    _parameters.RemoveRowsCalcMultVar = SpecParser.ReadFirstValue(0, _resultRows(244).Values(0))
                     ReDim CreepFactors(1)
-                    Call CellWriter.ReadVariables(_resultRows(244).ThisPart(0), 0, 0, Girders, CreepFactors)
+                    Call CellWriter.ReadVariables(_resultRows(244).Values(0), 0, 0, Girders, CreepFactors)
 
                     Channels = 0
 
@@ -262,18 +262,18 @@ Namespace Reporting
                         Channels = CellWriter.CountObservations(_parameters.RemoveRowsCalcMultVar, Elements)
 
                     End If
-                    _parameters.RemoveRowsCalcMultVal = CStr(_resultRows(245).ThisPart(0))
+                    _parameters.RemoveRowsCalcMultVal = CStr(_resultRows(245).Values(0))
 
-                    Title = StringTable.GetString(920577) & _resultRows(244).ThisPart(0) & StringTable.GetString(920609) & _resultRows(245).ThisPart(0)
+                    Title = StringTable.GetString(920577) & _resultRows(244).Values(0) & StringTable.GetString(920609) & _resultRows(245).Values(0)
                 End If
 
             End If
 
-            _parameters.RSpecType = CInt(_resultRows(233).ThisPart(0))
-            _parameters.RValues = CStr(_resultRows(234).ThisPart(0))
+            _parameters.RSpecType = CInt(_resultRows(233).Values(0))
+            _parameters.RValues = CStr(_resultRows(234).Values(0))
 
-            _parameters.PrimaryMult = MathHelper.ReadDouble(_resultRows(12).ThisPart(0))
-            _parameters.SecondaryMult = MathHelper.ReadDouble(_resultRows(13).ThisPart(0))
+            _parameters.PrimaryMult = MathHelper.ReadDouble(_resultRows(12).Values(0))
+            _parameters.SecondaryMult = MathHelper.ReadDouble(_resultRows(13).Values(0))
 
             ' A multiplier of zero turns its flag off, and any other value leaves it on.
             _parameters.PrimaryFlag = 1
@@ -287,16 +287,16 @@ Namespace Reporting
                 _parameters.SecondaryFlag = 0
             End If
 
-            Omega = MathHelper.ReadDouble(_resultRows(32).ThisPart(0))
-            Deflection = MathHelper.ReadDouble(_resultRows(19).ThisPart(0))
+            Omega = MathHelper.ReadDouble(_resultRows(32).Values(0))
+            Deflection = MathHelper.ReadDouble(_resultRows(19).Values(0))
 
             ' Each spec limit and the target carry their own flag, filled in by ParseSampleText
             ' from the cell text.
-            Call ControlChartRules.ParseSampleText(_resultRows(33).ThisPart(0), _parameters.LowerSpecFlag, _parameters.LowerSpec)
-            Call ControlChartRules.ParseSampleText(_resultRows(34).ThisPart(0), _parameters.UpperSpecFlag, _parameters.UpperSpec)
-            Call ControlChartRules.ParseSampleText(_resultRows(35).ThisPart(0), _parameters.TargetFlag, _parameters.Target)
+            Call ControlChartRules.ParseSampleText(_resultRows(33).Values(0), _parameters.LowerSpecFlag, _parameters.LowerSpec)
+            Call ControlChartRules.ParseSampleText(_resultRows(34).Values(0), _parameters.UpperSpecFlag, _parameters.UpperSpec)
+            Call ControlChartRules.ParseSampleText(_resultRows(35).Values(0), _parameters.TargetFlag, _parameters.Target)
 
-            Generation = CInt(_resultRows(15).ThisPart(0))
+            Generation = CInt(_resultRows(15).Values(0))
 
             ' Without stages a single fixed mean and sigma are read. With stages, one set of
             ' values is read for each stage.
@@ -317,7 +317,7 @@ Namespace Reporting
 
             Cycles = Generation
 
-            _rawIndex = CInt(MathHelper.ReadDouble(_resultRows(66).ThisPart(0)))
+            _rawIndex = CInt(MathHelper.ReadDouble(_resultRows(66).Values(0)))
 
             ' Nine optional digits, the string from the table, then one zero for each decimal
             ' place in cell 66. For example, 3 gives "#########" & s & "000".
@@ -327,7 +327,7 @@ Namespace Reporting
                 _parameters.LabelFmt = New String("#"c, 9) & StringTable.GetString(5586)
             End If
 
-            GroupTotal = CInt(MathHelper.ReadDouble(_resultRows(31).ThisPart(0)))
+            GroupTotal = CInt(MathHelper.ReadDouble(_resultRows(31).Values(0)))
             ' Cursor is 0 when cell 31 reads zero and 1 for any other value.
             If GroupTotal = 0 Then
                 Cursor = 0
@@ -342,11 +342,11 @@ Namespace Reporting
             _parameters.showzones = 1
             _parameters.UseRuns = 1
             _parameters.Showruns = 1
-            _parameters.ShowEwmaXbar = CInt(_resultRows(51).ThisPart(0))
-            _parameters.ShowMA = CInt(_resultRows(53).ThisPart(0))
-            _parameters.MaWidth = CInt(MathHelper.ReadDouble(_resultRows(18).ThisPart(0)))
-            _parameters.ShowEwmaR = CInt(_resultRows(52).ThisPart(0))
-            _parameters.Ewma = MathHelper.ReadDouble(_resultRows(17).ThisPart(0))
+            _parameters.ShowEwmaXbar = CInt(_resultRows(51).Values(0))
+            _parameters.ShowMA = CInt(_resultRows(53).Values(0))
+            _parameters.MaWidth = CInt(MathHelper.ReadDouble(_resultRows(18).Values(0)))
+            _parameters.ShowEwmaR = CInt(_resultRows(52).Values(0))
+            _parameters.Ewma = MathHelper.ReadDouble(_resultRows(17).Values(0))
             Call ProgressReporter.DoEvents()
 
             If _parameters.ShowEwmaXbar <> 0 Or _parameters.ShowEwmaR <> 0 Then
@@ -356,13 +356,13 @@ Namespace Reporting
                 _parameters.EwmaFactor = _parameters.Ewma / (2 - _parameters.Ewma)
             End If
 
-            _parameters.showCap = CInt(_resultRows(47).ThisPart(0))
-            Span = CInt(_resultRows(48).ThisPart(0))
-            Extent = CInt(_resultRows(46).ThisPart(0))
-            _parameters.ShowXBARplot = CInt(_resultRows(49).ThisPart(0))
-            _parameters.ShowHistogram = CInt(_resultRows(55).ThisPart(0))
-            _parameters.ShowRplot = CInt(_resultRows(50).ThisPart(0))
-            _parameters.rowvarskip = CInt(MathHelper.ReadDouble(_resultRows(16).ThisPart(0)))
+            _parameters.showCap = CInt(_resultRows(47).Values(0))
+            Span = CInt(_resultRows(48).Values(0))
+            Extent = CInt(_resultRows(46).Values(0))
+            _parameters.ShowXBARplot = CInt(_resultRows(49).Values(0))
+            _parameters.ShowHistogram = CInt(_resultRows(55).Values(0))
+            _parameters.ShowRplot = CInt(_resultRows(50).Values(0))
+            _parameters.rowvarskip = CInt(MathHelper.ReadDouble(_resultRows(16).Values(0)))
             _parameters.showOOClabels = 1
 
             _rawIndex = 0
@@ -384,14 +384,14 @@ Namespace Reporting
 
             ' 2π.
             Beta = 6.28318530717958
-            Attempts = CInt(_resultRows(44).ThisPart(0))
+            Attempts = CInt(_resultRows(44).Values(0))
 
             ' Re-read the sheet count before the label and data columns are counted.
             Elements = CellWriter.GetCount()
 
-            _parameters.LabelVar = SpecParser.ReadFirstValue(0, _resultRows(2).ThisPart(0))
+            _parameters.LabelVar = SpecParser.ReadFirstValue(0, _resultRows(2).Values(0))
             ReDim LoadFactors(1)
-            Call CellWriter.ReadVariables(_resultRows(2).ThisPart(0), 0, 0, Lanes, LoadFactors)
+            Call CellWriter.ReadVariables(_resultRows(2).Values(0), 0, 0, Lanes, LoadFactors)
 
             PrintWidth = 0
 
@@ -403,9 +403,9 @@ Namespace Reporting
                 PrintWidth = CellWriter.CountObservations(_parameters.LabelVar, Elements)
             End If
 
-            _parameters.PointLabelVar = SpecParser.ReadFirstValue(0, _resultRows(228).ThisPart(0))
+            _parameters.PointLabelVar = SpecParser.ReadFirstValue(0, _resultRows(228).Values(0))
             ReDim ShearFactors(1)
-            Call CellWriter.ReadVariables(_resultRows(228).ThisPart(0), 0, 0, Stiffeners, ShearFactors)
+            Call CellWriter.ReadVariables(_resultRows(228).Values(0), 0, 0, Stiffeners, ShearFactors)
 
             FontSize = 0
 
@@ -420,7 +420,7 @@ Namespace Reporting
             ' Multi-column input needs at least one column. With none, the run stops with message
             ' 37. For single-column input NumVars is not set here.
             If _parameters.InputType = 1 Then
-                Call CellWriter.ReadVariables(_resultRows(1).ThisPart(0), 0, 0, _parameters.NumVars, ExtraFactors)
+                Call CellWriter.ReadVariables(_resultRows(1).Values(0), 0, 0, _parameters.NumVars, ExtraFactors)
 
                 If _parameters.NumVars < 1 Then
                     _errorMessage = _messages(37)
@@ -435,12 +435,12 @@ Namespace Reporting
 
             ReDim Connectivity(Revision, 1)
 
-            Call CellWriter.ParseColumnList(1, _resultRows(56).ThisPart(0), ElementTypes, Connectivity)
-            Call CellWriter.ParseColumnList(2, _resultRows(57).ThisPart(0), ElementTypes, Connectivity)
+            Call CellWriter.ParseColumnList(1, _resultRows(56).Values(0), ElementTypes, Connectivity)
+            Call CellWriter.ParseColumnList(2, _resultRows(57).Values(0), ElementTypes, Connectivity)
             Call ProgressReporter.DoEvents()
 
-            Sites = SpecParser.ReadFirstValue(0, _resultRows(56).ThisPart(0))
-            Tally = SpecParser.ReadFirstValue(0, _resultRows(57).ThisPart(0))
+            Sites = SpecParser.ReadFirstValue(0, _resultRows(56).Values(0))
+            Tally = SpecParser.ReadFirstValue(0, _resultRows(57).Values(0))
 
             Partition = 0
 
@@ -575,7 +575,7 @@ Namespace Reporting
             _parameters.RowStop = _parameters.NumRows
 
             ' Cell 45 equal to 1 maps to 0; every other value maps to 2.
-            StepIndex = CInt(_resultRows(45).ThisPart(0))
+            StepIndex = CInt(_resultRows(45).Values(0))
             If StepIndex = 1 Then
                 StepIndex = 0
             Else
@@ -603,20 +603,20 @@ Namespace Reporting
             ' Second pass: row selection now comes from cells 8, 9, 10 and 164 (and 221–224,
             ' 246–250 below) instead of 4, 5, 6 and 163. CalcRows and ChartRows are again loaded
             ' from the same cells.
-            _parameters.CalcRows.Method = CInt(_resultRows(8).ThisPart(0))
-            _parameters.CalcRows.FirstRow = CInt(MathHelper.ReadDouble(_resultRows(9).ThisPart(0)))
-            _parameters.CalcRows.LastRow = CInt(MathHelper.ReadDouble(_resultRows(10).ThisPart(0)))
-            _parameters.CalcRows.N = CInt(MathHelper.ReadDouble(_resultRows(164).ThisPart(0)))
-            _parameters.ChartRows.Method = CInt(_resultRows(8).ThisPart(0))
-            _parameters.ChartRows.FirstRow = CInt(MathHelper.ReadDouble(_resultRows(9).ThisPart(0)))
-            _parameters.ChartRows.LastRow = CInt(MathHelper.ReadDouble(_resultRows(10).ThisPart(0)))
-            _parameters.ChartRows.N = CInt(MathHelper.ReadDouble(_resultRows(164).ThisPart(0)))
+            _parameters.CalcRows.Method = CInt(_resultRows(8).Values(0))
+            _parameters.CalcRows.FirstRow = CInt(MathHelper.ReadDouble(_resultRows(9).Values(0)))
+            _parameters.CalcRows.LastRow = CInt(MathHelper.ReadDouble(_resultRows(10).Values(0)))
+            _parameters.CalcRows.N = CInt(MathHelper.ReadDouble(_resultRows(164).Values(0)))
+            _parameters.ChartRows.Method = CInt(_resultRows(8).Values(0))
+            _parameters.ChartRows.FirstRow = CInt(MathHelper.ReadDouble(_resultRows(9).Values(0)))
+            _parameters.ChartRows.LastRow = CInt(MathHelper.ReadDouble(_resultRows(10).Values(0)))
+            _parameters.ChartRows.N = CInt(MathHelper.ReadDouble(_resultRows(164).Values(0)))
 
             If _parameters.StageType = 0 Then
                 If _parameters.CalcRows.Method = 4 Then
-                    _parameters.KeepRowsCalcOneVar = SpecParser.ReadFirstValue(0, _resultRows(221).ThisPart(0))
+                    _parameters.KeepRowsCalcOneVar = SpecParser.ReadFirstValue(0, _resultRows(221).Values(0))
                     ReDim DeadFactors(1)
-                    Call CellWriter.ReadVariables(_resultRows(221).ThisPart(0), 0, 0, Anchors, DeadFactors)
+                    Call CellWriter.ReadVariables(_resultRows(221).Values(0), 0, 0, Anchors, DeadFactors)
 
                     FirstRow = 0
 
@@ -629,14 +629,14 @@ Namespace Reporting
                         FirstRow = CellWriter.CountObservations(_parameters.KeepRowsCalcOneVar, Elements)
 
                     End If
-                    _parameters.KeepRowsCalcOneVal = CStr(_resultRows(222).ThisPart(0))
+                    _parameters.KeepRowsCalcOneVal = CStr(_resultRows(222).Values(0))
 
                 End If
 
                 If _parameters.CalcRows.Method = 5 Then
-                    _parameters.RemoveRowsCalcOneVar = SpecParser.ReadFirstValue(0, _resultRows(223).ThisPart(0))
+                    _parameters.RemoveRowsCalcOneVar = SpecParser.ReadFirstValue(0, _resultRows(223).Values(0))
                     ReDim LiveFactors(1)
-                    Call CellWriter.ReadVariables(_resultRows(223).ThisPart(0), 0, 0, Piers, LiveFactors)
+                    Call CellWriter.ReadVariables(_resultRows(223).Values(0), 0, 0, Piers, LiveFactors)
 
                     LastRow = 0
 
@@ -649,7 +649,7 @@ Namespace Reporting
                         LastRow = CellWriter.CountObservations(_parameters.RemoveRowsCalcOneVar, Elements)
 
                     End If
-                    _parameters.RemoveRowsCalcOneVal = CStr(_resultRows(224).ThisPart(0))
+                    _parameters.RemoveRowsCalcOneVal = CStr(_resultRows(224).Values(0))
 
                 End If
 
@@ -657,10 +657,10 @@ Namespace Reporting
                     Select Case (_parameters.CalcRows.Method)
                         Case 0, 1, 2, 3
                         Case 4
-                            Title = StringTable.GetString(920577) & _resultRows(221).ThisPart(0) & StringTable.GetString(920592) & _resultRows(222).ThisPart(0)
+                            Title = StringTable.GetString(920577) & _resultRows(221).Values(0) & StringTable.GetString(920592) & _resultRows(222).Values(0)
 
                         Case 5
-                            Title = StringTable.GetString(920577) & _resultRows(223).ThisPart(0) & StringTable.GetString(920609) & _resultRows(224).ThisPart(0)
+                            Title = StringTable.GetString(920577) & _resultRows(223).Values(0) & StringTable.GetString(920609) & _resultRows(224).Values(0)
 
                     End Select
                 Else
@@ -670,29 +670,29 @@ Namespace Reporting
                             Title = StringTable.GetString(986919)
 
                         Case 1
-                            Title = StringTable.GetString(986958) & _resultRows(9).ThisPart(0) & StringTable.GetString(920361) & _resultRows(10).ThisPart(0)
+                            Title = StringTable.GetString(986958) & _resultRows(9).Values(0) & StringTable.GetString(920361) & _resultRows(10).Values(0)
 
                         Case 2
-                            Title = StringTable.GetString(987009) & _resultRows(164).ThisPart(0) & StringTable.GetString(920730)
+                            Title = StringTable.GetString(987009) & _resultRows(164).Values(0) & StringTable.GetString(920730)
 
                         Case 3
-                            Title = StringTable.GetString(987070) & _resultRows(164).ThisPart(0) & StringTable.GetString(920730)
+                            Title = StringTable.GetString(987070) & _resultRows(164).Values(0) & StringTable.GetString(920730)
 
                         Case 4
-                            Title = StringTable.GetString(920577) & _resultRows(221).ThisPart(0) & StringTable.GetString(920592) & _resultRows(222).ThisPart(0)
+                            Title = StringTable.GetString(920577) & _resultRows(221).Values(0) & StringTable.GetString(920592) & _resultRows(222).Values(0)
 
                         Case 5
-                            Title = StringTable.GetString(920577) & _resultRows(223).ThisPart(0) & StringTable.GetString(920609) & _resultRows(224).ThisPart(0)
+                            Title = StringTable.GetString(920577) & _resultRows(223).Values(0) & StringTable.GetString(920609) & _resultRows(224).Values(0)
 
                     End Select
                 End If
             Else
-                _parameters.CalcRows.RowKeepMethod = CInt(_resultRows(246).ThisPart(0))
+                _parameters.CalcRows.RowKeepMethod = CInt(_resultRows(246).Values(0))
                 If _parameters.StagesSpecType = 0 Then
 
-                    _parameters.StageVar = SpecParser.ReadFirstValue(0, _resultRows(227).ThisPart(0))
+                    _parameters.StageVar = SpecParser.ReadFirstValue(0, _resultRows(227).Values(0))
                     ReDim AxialFactors(1)
-                    Call CellWriter.ReadVariables(_resultRows(227).ThisPart(0), 0, 0, Hinges, AxialFactors)
+                    Call CellWriter.ReadVariables(_resultRows(227).Values(0), 0, 0, Hinges, AxialFactors)
 
                     LineWidth = 0
 
@@ -714,9 +714,9 @@ Namespace Reporting
 
                 If _parameters.CalcRows.RowKeepMethod = 1 Then
 
-                    _parameters.KeepRowsCalcMultVar = SpecParser.ReadFirstValue(0, _resultRows(247).ThisPart(0))
+                    _parameters.KeepRowsCalcMultVar = SpecParser.ReadFirstValue(0, _resultRows(247).Values(0))
                     ReDim ThermalFactors(1)
-                    Call CellWriter.ReadVariables(_resultRows(247).ThisPart(0), 0, 0, Beams, ThermalFactors)
+                    Call CellWriter.ReadVariables(_resultRows(247).Values(0), 0, 0, Beams, ThermalFactors)
 
                     Flags = 0
 
@@ -729,16 +729,16 @@ Namespace Reporting
                         Flags = CellWriter.CountObservations(_parameters.KeepRowsCalcMultVar, Elements)
 
                     End If
-                    _parameters.KeepRowsCalcMultVal = CStr(_resultRows(248).ThisPart(0))
+                    _parameters.KeepRowsCalcMultVal = CStr(_resultRows(248).Values(0))
 
-                    Title = StringTable.GetString(920577) & _resultRows(247).ThisPart(0) & StringTable.GetString(920592) & _resultRows(248).ThisPart(0)
+                    Title = StringTable.GetString(920577) & _resultRows(247).Values(0) & StringTable.GetString(920592) & _resultRows(248).Values(0)
                 End If
 
                 If _parameters.CalcRows.RowKeepMethod = 2 Then
 
-                    _parameters.RemoveRowsCalcMultVar = SpecParser.ReadFirstValue(0, _resultRows(249).ThisPart(0))
+                    _parameters.RemoveRowsCalcMultVar = SpecParser.ReadFirstValue(0, _resultRows(249).Values(0))
                     ReDim CreepFactors(1)
-                    Call CellWriter.ReadVariables(_resultRows(249).ThisPart(0), 0, 0, Girders, CreepFactors)
+                    Call CellWriter.ReadVariables(_resultRows(249).Values(0), 0, 0, Girders, CreepFactors)
 
                     Channels = 0
 
@@ -751,9 +751,9 @@ Namespace Reporting
                         Channels = CellWriter.CountObservations(_parameters.RemoveRowsCalcMultVar, Elements)
 
                     End If
-                    _parameters.RemoveRowsCalcMultVal = CStr(_resultRows(250).ThisPart(0))
+                    _parameters.RemoveRowsCalcMultVal = CStr(_resultRows(250).Values(0))
 
-                    Title = StringTable.GetString(920577) & _resultRows(249).ThisPart(0) & StringTable.GetString(920609) & _resultRows(250).ThisPart(0)
+                    Title = StringTable.GetString(920577) & _resultRows(249).Values(0) & StringTable.GetString(920609) & _resultRows(250).Values(0)
                 End If
 
             End If
