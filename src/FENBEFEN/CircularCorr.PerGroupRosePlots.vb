@@ -89,7 +89,7 @@ Partial Public NotInheritable Class CircularCorr
 					ProgressReporter.ResizeGroups(_scatterPlots(1).PD.NumGroups, _scatterPlots(1).PD.MaxGroupVars, _scatterPlots(1).PD.GroupVars, _scatterPlots(1).PD.NumGroupVars, _sectionInfos)
 					_groupVarFlag = 0
 					If _scatterPlots(1).PD.GroupVars(1) > 0 Then
-						_noteRow = _sectionInfos(_rosePlotIndex).LevelCodes(1)
+						_noteRow = _sectionInfos(_rosePlotIndex).VNum(1)
 						_groupNameValue = CellWriter.ComputeLabel(_sectionInfos(_rosePlotIndex).LevelValues(1), _factorList(1), _groupCounter, 0, "", _factorValue)
 						Select Case VarType(_sectionInfos(_rosePlotIndex).LevelValues(1))
 							' A Null or Empty level value gives a blank group name; string values

@@ -152,8 +152,8 @@ Partial Public NotInheritable Class PanelFrm
                     ' PanelNum counts from zero while CurrTab counts from one. Only a VarID 100
                     ' field on this tab sets Columns, which is the cutoff that fields must exceed
                     ' in VarTop to be laid out.
-                    If ControlDefs(CurrPanel).PanelNum + 1 = CurrTab AndAlso ControlDefs(CurrPanel).VarID = 100 Then
-                        ButtonCalc.Columns = ButtonCalc.CalculateWidth(Enums._ButtonType.SolveForList_100, 0, 0, ControlDefs(CurrPanel).CallingVariableName, True)
+                    If ControlDefs(CurrPanel).PanelNum + 1 = CurrTab AndAlso ControlDefs(CurrPanel).ControlType = 100 Then
+                        ButtonCalc.Columns = ButtonCalc.CalculateWidth(Enums._ButtonType.SolveForList_100, 0, 0, ControlDefs(CurrPanel).MeasuredSize, True)
                     End If
                 Next
 
@@ -188,15 +188,15 @@ Partial Public NotInheritable Class PanelFrm
 
                 For CurrPanel = 1 To NumObjects
                     With ControlDefs(LevelIndex(CurrPanel))
-                        If .VarIndex <> -1 Then
-                            LastButtonType = CType(.VarID, Enums._ButtonType)
+                        If .State <> -1 Then
+                            LastButtonType = CType(.ControlType, Enums._ButtonType)
 
                             Select Case LastButtonType
                                 Case Enums._ButtonType.HeadingPanel_36
                                     ' The substituted sub-heading type is used only for the
                                     ' position calculation. SetControlTop still gets the original
                                     ' VarID.
-                                    If InStr(.VarHint, StringTable.GetString(336927)) Then LastButtonType = Enums._ButtonType.SubHeadingPanel_26
+                                    If InStr(.Caption, StringTable.GetString(336927)) Then LastButtonType = Enums._ButtonType.SubHeadingPanel_26
                             End Select
 
                             ' A vertical spacer passes VarValue as its size and forces ShowBorders
@@ -205,17 +205,17 @@ Partial Public NotInheritable Class PanelFrm
                                 ButtonCalc.ShowBorders = True
                                 ObjTop = ButtonCalc.CalculateWidth(LastButtonType, 0, CInt(.VarValue(0)), 0, False)
                             Else
-                                ObjTop = ButtonCalc.CalculateWidth(LastButtonType, 0, 0, .CallingVariableName, True)
+                                ObjTop = ButtonCalc.CalculateWidth(LastButtonType, 0, 0, .MeasuredSize, True)
                             End If
 
                             ' Fields with VarID 100 are only used to set Columns above and are
                             ' never positioned here.
-                            If .VarID <> 100 Then
+                            If .ControlType <> 100 Then
                                 ' AutoScrollPosition.Y is zero or negative once the panel is
                                 ' scrolled. Adding it turns the layout position into the control's
                                 ' client Top.
                                 ObjTop += LayoutPanel1(CurrTab).AutoScrollPosition.Y
-                                Call SetControlTop(CType(.VarID, Enums._ButtonType), LevelIndex(CurrPanel), ObjTop, .VarHint)
+                                Call SetControlTop(CType(.ControlType, Enums._ButtonType), LevelIndex(CurrPanel), ObjTop, .Caption)
                             End If
 
 
@@ -228,7 +228,7 @@ Partial Public NotInheritable Class PanelFrm
                                 ' NextID becomes the first later field with a VarIndex other than
                                 ' -1.
                                 For j = CurrPanel + 1 To NumObjects
-                                    If ControlDefs(LevelIndex(j)).VarIndex <> -1 Then
+                                    If ControlDefs(LevelIndex(j)).State <> -1 Then
                                         NextID = LevelIndex(j)
                                         Exit For
                                     End If
@@ -248,7 +248,7 @@ Partial Public NotInheritable Class PanelFrm
                                 ' Borders are turned off unless the next object is bulleted or a
                                 ' spacer.
                                 If TopLoc(LevelIndex(CurrPanel)) < TopLoc(NextID) + 5 And TopLoc(LevelIndex(CurrPanel)) > TopLoc(NextID) - 5 Then
-                                    Select Case ButtonCalc.KindFor(CType(ControlDefs(NextID).VarID, Enums._ButtonType))
+                                    Select Case ButtonCalc.KindFor(CType(ControlDefs(NextID).ControlType, Enums._ButtonType))
                                         Case ButtonMetrics.ButtonCategory.Bulleted, ButtonMetrics.ButtonCategory.Spacer
                                         Case Else
                                             ButtonCalc.ShowBorders = False

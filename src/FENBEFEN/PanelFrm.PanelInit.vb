@@ -282,7 +282,7 @@ Partial Public NotInheritable Class PanelFrm
                 If .ControlType = -1 Then Continue For  'don't build a label control
                 ' TabNumber is 0-based, while LayoutPanel1 and the other tab arrays start at 1.
                 ' Type 6 fields are still built here even though they are not in the tab order.
-                BuildFieldRow((.TabNumber + 1), .ControlType, i, .ParentCopy, .Column, .Top - 8, .TopOffset, .Left, .Width)
+                BuildFieldRow((.TabNumber + 1), .ControlType, i, .Caption, .Column, .Top - 8, .TopOffset, .Left, .Width)
             End With
         Next i
 

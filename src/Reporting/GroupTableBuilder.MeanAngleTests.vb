@@ -49,7 +49,7 @@ Partial Friend NotInheritable Class GroupTableBuilder
             End If
             ' ReDim clears the previous group's values. Slot 0 is never used.
             ReDim _rowValues(8)
-            _rowValues(1) = _sections(_groupIndex).ElementVar(1)
+            _rowValues(1) = _sections(_groupIndex).Labels(1)
             _rowValues(2) = ValueFormatter.FormatValue(GroupRows(_groupIndex).Count, StringTable.GetString(5586))
             _rowValues(3) = ValueFormatter.FormatValue(RoseStatistics.ConvertAngleFromDegrees(1, GroupRows(_groupIndex).MeanAngle.Value, _options.DataType), _numberFormat)
             ' The reference angle comes from the options, so it is the same on every row.

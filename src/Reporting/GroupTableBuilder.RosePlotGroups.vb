@@ -84,7 +84,7 @@ Friend NotInheritable Partial Class GroupTableBuilder
 					ProgressReporter.ResizeGroups(ScatterPlots(1).PD.NumGroups, ScatterPlots(1).PD.MaxGroupVars, ScatterPlots(1).PD.GroupVars, ScatterPlots(1).PD.NumGroupVars, _sections)
 					LastRow = 0
 					If ScatterPlots(1).PD.GroupVars(1) > 0 Then
-						Gap = _sections(PageNumber).LevelIndex(1)
+						Gap = _sections(PageNumber).VNum(1)
 						Tag = CellWriter.ComputeLabel(_sections(PageNumber).LevelValues(1), ActiveFactors(1), Rows, 0, "", CachedValue)
 
 						' Empty or null levels give an empty group name, string levels are used as

@@ -116,7 +116,7 @@ Namespace Reporting
           ' Names are filled only when a first grouping variable exists. Otherwise they stay
           ' unset.
           If ScatterPlots(1).PD.GroupVars(1) > 0 Then
-            Gap = _sections(_groupIndex).GroupCount(1)
+            Gap = _sections(_groupIndex).VNum(1)
             Tag = CellWriter.ComputeLabel(_sections(_groupIndex).GroupValue(1), _
                     ActiveFactors(1), Rows, 0, "", CachedValue)
             ' Empty or null group values give blank names. Strings are kept as they are, while

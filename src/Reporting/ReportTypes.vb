@@ -336,8 +336,8 @@ Partial Module ReportTypes
             End Get
         End Property
         ' The panel builds its controls from the fields the layout line sets (ButtonMetrics.DispatchRecord):
-        ' the type, the tab, the top, the left edge and label width, the height, the width, the caption
-        ' and the place in the tab.
+        ' the type, the tab, the top, the left edge and label width, the height, the width and the place
+        ' in the tab.
         Public ReadOnly Property ControlType As Integer
             Get
                 Return TypeCode
@@ -389,19 +389,9 @@ Partial Module ReportTypes
                 Return PosX
             End Get
         End Property
-        Public ReadOnly Property ParentCopy As String
-            Get
-                Return Caption
-            End Get
-        End Property
         ' The panel lays a tab out again (PanelFrm.ArrangeControls) and marks the tab of a field that is
-        ' hidden or shown (SeriesBuilder) under these names: the type, the tab, the top, the place in
-        ' the tab, the state (-1 hidden), the caption and the size the layout measured the field with.
-        Public ReadOnly Property VarID As Integer
-            Get
-                Return TypeCode
-            End Get
-        End Property
+        ' hidden or shown (SeriesBuilder) under these names: the tab, the top, the place in the tab and
+        ' the size the layout measured the field with.
         Public ReadOnly Property PanelNum As Integer
             Get
                 Return Rows
@@ -422,17 +412,7 @@ Partial Module ReportTypes
                 Return Index
             End Get
         End Property
-        Public ReadOnly Property VarIndex As Integer
-            Get
-                Return State
-            End Get
-        End Property
-        Public ReadOnly Property VarHint As String
-            Get
-                Return Caption
-            End Get
-        End Property
-        Public ReadOnly Property CallingVariableName As Integer
+        Public ReadOnly Property MeasuredSize As Integer
             Get
                 Return Decimals
             End Get
@@ -766,11 +746,6 @@ Partial Module ReportTypes
                 Return Labels
             End Get
         End Property
-        Public ReadOnly Property ElementVar As Object()
-            Get
-                Return Labels
-            End Get
-        End Property
         Public ReadOnly Property GroupValue As Object()
             Get
                 Return Labels
@@ -804,21 +779,6 @@ Partial Module ReportTypes
         Public ReadOnly Property VarName As Object()
             Get
                 Return Labels
-            End Get
-        End Property
-        Public ReadOnly Property GroupCount As Integer()
-            Get
-                Return VNum
-            End Get
-        End Property
-        Public ReadOnly Property LevelCodes As Integer()
-            Get
-                Return VNum
-            End Get
-        End Property
-        Public ReadOnly Property LevelIndex As Integer()
-            Get
-                Return VNum
             End Get
         End Property
     End Structure
