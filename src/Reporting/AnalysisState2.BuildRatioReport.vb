@@ -45,18 +45,18 @@ Partial Friend NotInheritable Class AnalysisState2
         If SubsetSize = 0 Then
             ' The ratio statistics flag comes from setting 82 when SubsetSize is 0 and from
             ' setting 158 otherwise.
-            AppraisalFormat.RatioStats = AppraisalFormat.IncludeGroupStatistics(ExtraSettings(82).Values(0), _decimalPlaces)
+            AppraisalFormat.RatioStats = AppraisalFormat.GetFormat(ExtraSettings(82).Values(0), _decimalPlaces)
         Else
-            AppraisalFormat.RatioStats = AppraisalFormat.IncludeGroupStatistics(ExtraSettings(158).Values(0), _decimalPlaces)
+            AppraisalFormat.RatioStats = AppraisalFormat.GetFormat(ExtraSettings(158).Values(0), _decimalPlaces)
         End If
-        AppraisalFormat.PercentStats = AppraisalFormat.IncludeGroupStatistics(ExtraSettings(156).Values(0), _decimalPlaces)
-        AppraisalFormat.PVals = AppraisalFormat.IncludeGroupStatistics(ExtraSettings(83).Values(0), _decimalPlaces)
-        AppraisalFormat.TestStats = AppraisalFormat.IncludeGroupStatistics(ExtraSettings(84).Values(0), _decimalPlaces)
-        AppraisalFormat.PRB = AppraisalFormat.IncludeGroupStatistics(ExtraSettings(159).Values(0), _decimalPlaces)
-        AppraisalFormat.PRD = AppraisalFormat.IncludeGroupStatistics(ExtraSettings(157).Values(0), _decimalPlaces)
-        AppraisalFormat.Corr = AppraisalFormat.IncludeGroupStatistics(ExtraSettings(160).Values(0), _decimalPlaces)
-        AppraisalFormat.Price_App = AppraisalFormat.IncludeGroupStatistics(ExtraSettings(85).Values(0), _decimalPlaces)
-        AppraisalFormat.AlphaTitle = AppraisalFormat.IncludeGroupStatistics(ExtraSettings(86).Values(0), _decimalPlaces)
+        AppraisalFormat.PercentStats = AppraisalFormat.GetFormat(ExtraSettings(156).Values(0), _decimalPlaces)
+        AppraisalFormat.PVals = AppraisalFormat.GetFormat(ExtraSettings(83).Values(0), _decimalPlaces)
+        AppraisalFormat.TestStats = AppraisalFormat.GetFormat(ExtraSettings(84).Values(0), _decimalPlaces)
+        AppraisalFormat.PRB = AppraisalFormat.GetFormat(ExtraSettings(159).Values(0), _decimalPlaces)
+        AppraisalFormat.PRD = AppraisalFormat.GetFormat(ExtraSettings(157).Values(0), _decimalPlaces)
+        AppraisalFormat.Corr = AppraisalFormat.GetFormat(ExtraSettings(160).Values(0), _decimalPlaces)
+        AppraisalFormat.Price_App = AppraisalFormat.GetFormat(ExtraSettings(85).Values(0), _decimalPlaces)
+        AppraisalFormat.AlphaTitle = AppraisalFormat.GetFormat(ExtraSettings(86).Values(0), _decimalPlaces)
         ' Decimal places are 0 while the statistics flags are read and 1 for everything after.
         _decimalPlaces = 1
 

@@ -498,7 +498,7 @@ Partial Module ReportTypes
     End Structure
 
     ''' <summary>
-    ''' Number formats of the appraisal ratio report, each built by IncludeGroupStatistics from a
+    ''' Number formats of the appraisal ratio report, each built by GetFormat from a
     ''' decimals setting.
     ''' </summary>
     Public Structure DecimalFormatTypeAppraisalRatios
@@ -515,7 +515,7 @@ Partial Module ReportTypes
         ''' <summary>
         ''' Same as DecimalFormatType.GetFormat; callers pass 0 as the second argument.
         ''' </summary>
-        Public Function IncludeGroupStatistics(ByVal setting As String, ByVal decimalPlaces As Integer) As String
+        Public Function GetFormat(ByVal setting As String, ByVal decimalPlaces As Integer) As String
             Return NumberFormatFor(setting)
         End Function
     End Structure
