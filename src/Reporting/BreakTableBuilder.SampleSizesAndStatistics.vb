@@ -85,35 +85,35 @@ Partial Friend NotInheritable Class BreakTableBuilder
                 ' same titles, so the last pass decides them.
                 Select Case SectionIndex
                     Case 1
-                        ComputeStatistic1()
+                        FillStatistic1()
                         plotTitle = StringTable.GetString(411654)
                         Label = StringTable.GetString(623777)
                     Case 2
-                        ComputeStatistic2(False)
+                        FillStatistic2(False)
                         plotTitle = StringTable.GetString(947762)
                         Label = StringTable.GetString(945732)
                     Case 3
-                        ComputeStatistic3(False)
+                        FillStatistic3(False)
                         plotTitle = StringTable.GetString(1187936) & Comment
                         Label = StringTable.GetString(1187975) & Comment
                     Case 4
-                        ComputeStatistic4(False)
+                        FillStatistic4(False)
                         plotTitle = StringTable.GetString(1187936) & Unit
                         Label = StringTable.GetString(1187975) & Unit
                     Case 5
-                        ComputeStatistic5()
+                        FillStatistic5()
                         plotTitle = StringTable.GetString(868290)
                         Label = StringTable.GetString(1070612)
                     Case 6
-                        ComputeStatistic6()
+                        FillStatistic6()
                         plotTitle = StringTable.GetString(868365)
                         Label = StringTable.GetString(1340708)
                     Case 7
-                        ComputeStatistic7()
+                        FillStatistic7()
                         plotTitle = StringTable.GetString(868414)
                         Label = StringTable.GetString(1340755)
                     Case Else
-                        ComputeDefaultStatistic()
+                        FillStatistic8()
                         plotTitle = StringTable.GetString(868471)
                         Label = StringTable.GetString(1340810)
                 End Select

@@ -244,30 +244,6 @@ Partial Friend NotInheritable Class BreakTableBuilder
     Private Sub FillStatistic8()
         FillCellStatistic(8)
     End Sub
-    Private Sub ComputeStatistic1()
-        FillCellStatistic(1)
-    End Sub
-    Private Sub ComputeStatistic2(ByVal percent As Boolean)
-        FillCellStatistic(2, percent)
-    End Sub
-    Private Sub ComputeStatistic3(ByVal percent As Boolean)
-        FillCellStatistic(3, percent)
-    End Sub
-    Private Sub ComputeStatistic4(ByVal percent As Boolean)
-        FillCellStatistic(4, percent)
-    End Sub
-    Private Sub ComputeStatistic5()
-        FillCellStatistic(5)
-    End Sub
-    Private Sub ComputeStatistic6()
-        FillCellStatistic(6)
-    End Sub
-    Private Sub ComputeStatistic7()
-        FillCellStatistic(7)
-    End Sub
-    Private Sub ComputeDefaultStatistic()
-        FillCellStatistic(8)
-    End Sub
 
 #End Region
 
