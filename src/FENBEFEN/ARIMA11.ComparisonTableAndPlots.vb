@@ -47,7 +47,7 @@ Namespace FENBEFEN
           End If
         End If
 
-        ReportPrinter.Invoke(ResidualLabel, 0, ResidualNumerator, DefaultIndex, ResidualDenominator, DefaultIndex, ValueFormatter.FormatValue(ResidualShare, StringTable.GetString(894553)), DefaultIndex, ValueFormatter.FormatValue(ResidualRatio, StringTable.GetString(892374)), DefaultIndex, ReportWriterRange)
+        ReportPrinter.WriteRow(ResidualLabel, 0, ResidualNumerator, DefaultIndex, ResidualDenominator, DefaultIndex, ValueFormatter.FormatValue(ResidualShare, StringTable.GetString(894553)), DefaultIndex, ValueFormatter.FormatValue(ResidualRatio, StringTable.GetString(892374)), DefaultIndex, ReportWriterRange)
       Next
 
       For Position = 1 To TableEndIndex
@@ -75,7 +75,7 @@ Namespace FENBEFEN
           SectionRatio = 0
         End If
 
-        ReportPrinter.Invoke(SectionLabel, 0, SectionNumerator, DefaultIndex, SectionDenominator, DefaultIndex, ValueFormatter.FormatValue(SectionShare, StringTable.GetString(894553)), DefaultIndex, ValueFormatter.FormatValue(SectionRatio, StringTable.GetString(892374)), DefaultIndex, ReportWriterRange)
+        ReportPrinter.WriteRow(SectionLabel, 0, SectionNumerator, DefaultIndex, SectionDenominator, DefaultIndex, ValueFormatter.FormatValue(SectionShare, StringTable.GetString(894553)), DefaultIndex, ValueFormatter.FormatValue(SectionRatio, StringTable.GetString(892374)), DefaultIndex, ReportWriterRange)
       Next
 
       ReportPrinter.WriteBlankLine(ReportWriterRange)

@@ -19,8 +19,8 @@ Partial Public NotInheritable Class ARIMA11
 				SectionOpened = 1
 				ReportPrinter.ApplyTabStops(_rulers(3), ReportWriterRange)
 				ReportPrinter.ApplyFormatting(ReportWriterRange, 1, 1)
-				ReportPrinter.Invoke("", 0, "", 0, StringTable.GetString(823273), 0, StringTable.GetString(799954), 0, "", 0, ReportWriterRange)
-				ReportPrinter.Invoke(StringTable.GetString(823072), 0, StringTable.GetString(797856), 0, StringTable.GetString(823252), 0, StringTable.GetString(799963), 0, StringTable.GetString(823296), 0, ReportWriterRange)
+				ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(823273), 0, StringTable.GetString(799954), 0, "", 0, ReportWriterRange)
+				ReportPrinter.WriteRow(StringTable.GetString(823072), 0, StringTable.GetString(797856), 0, StringTable.GetString(823252), 0, StringTable.GetString(799963), 0, StringTable.GetString(823296), 0, ReportWriterRange)
 				ReportPrinter.ApplyFormatting(ReportWriterRange, 0, 0)
 				ReportPrinter.ApplyTabStops(_rulers(3), ReportWriterRange)
 			End If
@@ -41,7 +41,7 @@ Partial Public NotInheritable Class ARIMA11
 					RowValues(5) = _labels(65)
 				End If
 
-				ReportPrinter.Invoke(RowValues(1), 0, RowValues(2), DefaultIndex, RowValues(3), DefaultIndex, RowValues(4), DefaultIndex, RowValues(5), 0, ReportWriterRange)
+				ReportPrinter.WriteRow(RowValues(1), 0, RowValues(2), DefaultIndex, RowValues(3), DefaultIndex, RowValues(4), DefaultIndex, RowValues(5), 0, ReportWriterRange)
 				' Clearing SectionOpened makes the next row reprint the headers on the new page.
 				If ReportSettings.PageLayout.CurrentPage = ReportSettings.PageLayout.PageLimit And Position < RowCount Then
 					ReportSettings.PageLayout.PageBreakFlag = -1

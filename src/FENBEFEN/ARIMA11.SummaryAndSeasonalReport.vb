@@ -114,8 +114,8 @@ Namespace FENBEFEN
             ReportPrinter.ApplyTabStops(_rulers(8), ReportWriterRange)
             ReportPrinter.ApplyFormatting(ReportWriterRange, 1, 1)
             ' These are two bold header rows, and the first leaves its fourth cell blank.
-            ReportPrinter.Invoke(StringTable.GetString(796405), 0, StringTable.GetString(796405), 0, StringTable.GetString(128886), 0, "", 0, StringTable.GetString(799954), 0, ReportWriterRange)
-            ReportPrinter.Invoke(StringTable.GetString(437238), 0, StringTable.GetString(811864), 0, StringTable.GetString(340974), 0, StringTable.GetString(800643), 0, StringTable.GetString(799963), 0, ReportWriterRange)
+            ReportPrinter.WriteRow(StringTable.GetString(796405), 0, StringTable.GetString(796405), 0, StringTable.GetString(128886), 0, "", 0, StringTable.GetString(799954), 0, ReportWriterRange)
+            ReportPrinter.WriteRow(StringTable.GetString(437238), 0, StringTable.GetString(811864), 0, StringTable.GetString(340974), 0, StringTable.GetString(800643), 0, StringTable.GetString(799963), 0, ReportWriterRange)
             ' Bold formatting is turned off so the rows that follow print plain.
             ReportPrinter.ApplyFormatting(ReportWriterRange, 0, 0)
         End Sub

@@ -38,9 +38,9 @@ Partial Public NotInheritable Class CircularCorr
 					Call ReportPrinter.SetRulerSevenTabStops(_rulers(2), 8L, 0.5, 1.7, 3.4, 4.3, 5, 5.2, 6.1, 6.8, 0, 0, 1, 1, 1, 1, 1, 1)
 					Call ReportPrinter.ApplyTabStops(_rulers(2), _headerSettings)
 
-					Call ReportPrinter.Invoke(StringTable.GetString(519933), 0, StringTable.GetString(808031), 0, StringTable.GetString(201047), 0, "", 0, StringTable.GetString(799954), 0, _headerSettings)
+					Call ReportPrinter.WriteRow(StringTable.GetString(519933), 0, StringTable.GetString(808031), 0, StringTable.GetString(201047), 0, "", 0, StringTable.GetString(799954), 0, _headerSettings)
 
-					Call ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(340341), 0, StringTable.GetString(821983), 0, StringTable.GetString(188752), 0, StringTable.GetString(799963), 0, _headerSettings)
+					Call ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(340341), 0, StringTable.GetString(821983), 0, StringTable.GetString(188752), 0, StringTable.GetString(799963), 0, _headerSettings)
 					Call ReportPrinter.ApplyFormatting(_headerSettings, 0, 0)
 					' Clearing the phase means the title and column headings print only before the
 					' first row of a page.
@@ -53,7 +53,7 @@ Partial Public NotInheritable Class CircularCorr
 				_rowValues(3) = ValueFormatter.FormatValue(_pairStats(_outerIndex, _innerIndex).ObservationRow3, _labelFormatAlt)
 				_rowValues(4) = ValueFormatter.FormatValue(_pairStats(_outerIndex, _innerIndex).YValue, _labelFormatAlt)
 				_rowValues(5) = ValueFormatter.FormatValue(_pairStats(_outerIndex, _innerIndex).RValue, _labelFormatAlt)
-				Call ReportPrinter.Invoke(_rowValues(1), _zeroPad, _rowValues(2), _zeroPad, _rowValues(3), _zeroPad, _rowValues(4), _zeroPad, _rowValues(5), _zeroPad, _headerSettings)
+				Call ReportPrinter.WriteRow(_rowValues(1), _zeroPad, _rowValues(2), _zeroPad, _rowValues(3), _zeroPad, _rowValues(4), _zeroPad, _rowValues(5), _zeroPad, _headerSettings)
 
 				' Start a new page when this one is full
 				If (ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit) And (_pairCount < _roseSettings.NumGroups * (_roseSettings.NumGroups - 1) \ 2) Then

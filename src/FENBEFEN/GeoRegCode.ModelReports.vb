@@ -40,11 +40,11 @@ Partial Public NotInheritable Class GeoRegCode
                 ReportPrinter.ApplyFormatting(Report, 1, 1)
                 ReportPrinter.WriteSectionTitle(StringTable.GetString(867053), 0, Report)
                 ReportPrinter.ApplyFormatting(Report, 1, 1)
-                ReportPrinter.Invoke(StringTable.GetString(553478), 0, StringTable.GetString(119935), 0, StringTable.GetString(912675), 0, _
+                ReportPrinter.WriteRow(StringTable.GetString(553478), 0, StringTable.GetString(119935), 0, StringTable.GetString(912675), 0, _
                     StringTable.GetString(1072803), 0, StringTable.GetString(1072820), 0, Report)
-                ReportPrinter.Invoke(StringTable.GetString(584088), 0, StringTable.GetString(119935), 0, StringTable.GetString(1072849), 0, _
+                ReportPrinter.WriteRow(StringTable.GetString(584088), 0, StringTable.GetString(119935), 0, StringTable.GetString(1072849), 0, _
                     StringTable.GetString(1072849), 0, StringTable.GetString(1072849), 0, Report)
-                ReportPrinter.Invoke(StringTable.GetString(892678), 0, StringTable.GetString(797856), 0, StringTable.GetString(1072874), 0, _
+                ReportPrinter.WriteRow(StringTable.GetString(892678), 0, StringTable.GetString(797856), 0, StringTable.GetString(1072874), 0, _
                     StringTable.GetString(1072874), 0, StringTable.GetString(1072895), 0, Report)
                 ReportPrinter.ApplyFormatting(Report, 0, 0)
             End If
@@ -100,10 +100,10 @@ Partial Public NotInheritable Class GeoRegCode
             ' row with an empty first cell.
             If Len(Cells(1)) > S.SkipChars Then
                 ReportPrinter.WriteCells(Cells(1), 0, Report)
-                ReportPrinter.Invoke("", 0, Cells(2), 0, Cells(3), CellSpacing, Cells(4), CellSpacing, _
+                ReportPrinter.WriteRow("", 0, Cells(2), 0, Cells(3), CellSpacing, Cells(4), CellSpacing, _
                     Cells(5), CellSpacing, Cells(6), CellSpacing, Report)
             Else
-                ReportPrinter.Invoke(Cells(1), 0, Cells(2), CellSpacing, Cells(3), CellSpacing, Cells(4), CellSpacing, _
+                ReportPrinter.WriteRow(Cells(1), 0, Cells(2), CellSpacing, Cells(3), CellSpacing, Cells(4), CellSpacing, _
                     Cells(5), CellSpacing, Cells(6), CellSpacing, Report)
             End If
 

@@ -43,9 +43,9 @@ Partial Public NotInheritable Class GeoRegCode
 
                 Call ReportPrinter.BuildRulerFromSpacing(Ruler, CellSpacing, Alpha, JLImp)
                 Call ReportPrinter.ApplyTabStops(Ruler, Report)
-                Call ReportPrinter.Invoke(StringTable.GetString(340985), 0, StringTable.GetString(951361), 0, StringTable.GetString(1072447), 0, StringTable.GetString(416322) & PS.CcStr & StringTable.GetString(29085), 0, StringTable.GetString(416393) & PS.CcStr & StringTable.GetString(29085), 0, Report)
-                Call ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(951446), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, Report)
-                Call ReportPrinter.Invoke(StringTable.GetString(951465), 0, StringTable.GetString(951488), 0, StringTable.GetString(951543), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, Report)
+                Call ReportPrinter.WriteRow(StringTable.GetString(340985), 0, StringTable.GetString(951361), 0, StringTable.GetString(1072447), 0, StringTable.GetString(416322) & PS.CcStr & StringTable.GetString(29085), 0, StringTable.GetString(416393) & PS.CcStr & StringTable.GetString(29085), 0, Report)
+                Call ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(951446), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, Report)
+                Call ReportPrinter.WriteRow(StringTable.GetString(951465), 0, StringTable.GetString(951488), 0, StringTable.GetString(951543), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, Report)
                 Call ReportPrinter.ApplyFormatting(Report, 0, 0)
             End If
             LineCount = LineCount + 1
@@ -87,9 +87,9 @@ Partial Public NotInheritable Class GeoRegCode
             ' line with an empty first cell.
             If Len(Cells(1)) > PS.SkipChars Then
                 Call ReportPrinter.WriteCells(Cells(1), 0, Report)
-                Call ReportPrinter.Invoke("", 0, Cells(2), CellSpacing, Cells(3), CellSpacing, Cells(4), CellSpacing, Cells(5), CellSpacing, Report)
+                Call ReportPrinter.WriteRow("", 0, Cells(2), CellSpacing, Cells(3), CellSpacing, Cells(4), CellSpacing, Cells(5), CellSpacing, Report)
             Else
-                Call ReportPrinter.Invoke(Cells(1), 0, Cells(2), CellSpacing, Cells(3), CellSpacing, Cells(4), CellSpacing, Cells(5), CellSpacing, Report)
+                Call ReportPrinter.WriteRow(Cells(1), 0, Cells(2), CellSpacing, Cells(3), CellSpacing, Cells(4), CellSpacing, Cells(5), CellSpacing, Report)
             End If
             ' Setting LineCount to 0 makes the next row reprint the title block and column
             ' headers.
@@ -128,10 +128,10 @@ Partial Public NotInheritable Class GeoRegCode
                 Call ReportPrinter.WriteSectionTitle(StringTable.GetString(654051), 0, Report)
                 Call ReportPrinter.ApplyFormatting(Report, 1, 1)
 
-                Call ReportPrinter.Invoke(StringTable.GetString(553478), 0, StringTable.GetString(119935), 0, StringTable.GetString(913449), 0, StringTable.GetString(950825), 0, StringTable.GetString(894855), 0, Report)
-                Call ReportPrinter.Invoke(StringTable.GetString(553478), 0, StringTable.GetString(119935), 0, StringTable.GetString(913449), 0, StringTable.GetString(959395), 0, StringTable.GetString(894855), 0, Report)
-                Call ReportPrinter.Invoke(StringTable.GetString(584088), 0, StringTable.GetString(119935), 0, StringTable.GetString(913449), 0, StringTable.GetString(950956), 0, StringTable.GetString(894855), 0, Report)
-                Call ReportPrinter.Invoke(StringTable.GetString(892678), 0, StringTable.GetString(797856), 0, StringTable.GetString(950567), 0, StringTable.GetString(950992), 0, StringTable.GetString(817308), 0, Report)
+                Call ReportPrinter.WriteRow(StringTable.GetString(553478), 0, StringTable.GetString(119935), 0, StringTable.GetString(913449), 0, StringTable.GetString(950825), 0, StringTable.GetString(894855), 0, Report)
+                Call ReportPrinter.WriteRow(StringTable.GetString(553478), 0, StringTable.GetString(119935), 0, StringTable.GetString(913449), 0, StringTable.GetString(959395), 0, StringTable.GetString(894855), 0, Report)
+                Call ReportPrinter.WriteRow(StringTable.GetString(584088), 0, StringTable.GetString(119935), 0, StringTable.GetString(913449), 0, StringTable.GetString(950956), 0, StringTable.GetString(894855), 0, Report)
+                Call ReportPrinter.WriteRow(StringTable.GetString(892678), 0, StringTable.GetString(797856), 0, StringTable.GetString(950567), 0, StringTable.GetString(950992), 0, StringTable.GetString(817308), 0, Report)
 
                 Call ReportPrinter.ApplyFormatting(Report, 0, 0)
 
@@ -188,9 +188,9 @@ Partial Public NotInheritable Class GeoRegCode
 
             If Len(Cells(1)) > PS.SkipChars Then
                 Call ReportPrinter.WriteCells(Cells(1), 0, Report)
-                Call ReportPrinter.Invoke("", 0, Cells(2), 0, Cells(3), CellSpacing, Cells(4), CellSpacing, Cells(5), CellSpacing, Cells(6), CellSpacing, Report)
+                Call ReportPrinter.WriteRow("", 0, Cells(2), 0, Cells(3), CellSpacing, Cells(4), CellSpacing, Cells(5), CellSpacing, Cells(6), CellSpacing, Report)
             Else
-                Call ReportPrinter.Invoke(Cells(1), 0, Cells(2), CellSpacing, Cells(3), CellSpacing, Cells(4), CellSpacing, Cells(5), CellSpacing, Cells(6), CellSpacing, Report)
+                Call ReportPrinter.WriteRow(Cells(1), 0, Cells(2), CellSpacing, Cells(3), CellSpacing, Cells(4), CellSpacing, Cells(5), CellSpacing, Cells(6), CellSpacing, Report)
             End If
             If LineCount = ReportSettings.PageLayout.PageLimit And J < PS.Model.NumTerms Then LineCount = 0
 

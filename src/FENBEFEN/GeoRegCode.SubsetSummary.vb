@@ -39,8 +39,8 @@ Dim SSPseudoR2 As Double, Temp As Double, Temp2 As Double
                 ReportPrinter.WriteSectionTitle(StringTable.GetString(867281), 0, Report)
                 ReportPrinter.WriteBlankLine(Report)
                 ReportPrinter.ApplyTabStops(Rulers(8), Report)
-                ReportPrinter.Invoke(StringTable.GetString(840588), 0, StringTable.GetString(843027), 0, StringTable.GetString(1073079), 0, "", 0, "", 0, Report)
-                ReportPrinter.Invoke(StringTable.GetString(951249), 0, StringTable.GetString(843034), 0, StringTable.GetString(650404), 0, StringTable.GetString(950567), 0, StringTable.GetString(1073094), 0, Report)
+                ReportPrinter.WriteRow(StringTable.GetString(840588), 0, StringTable.GetString(843027), 0, StringTable.GetString(1073079), 0, "", 0, "", 0, Report)
+                ReportPrinter.WriteRow(StringTable.GetString(951249), 0, StringTable.GetString(843034), 0, StringTable.GetString(650404), 0, StringTable.GetString(950567), 0, StringTable.GetString(1073094), 0, Report)
                 ReportPrinter.ApplyFormatting(Report, 0, 0)
             End If
             LineCount = LineCount + 1
@@ -68,7 +68,7 @@ Dim SSPseudoR2 As Double, Temp As Double, Temp2 As Double
                 Cells(4) = ValueFormatter.FormatValue(Temp2, Formats(10))
                 Cells(5) = ValueFormatter.FormatValue(Temp, Formats(11))
             End If
-            ReportPrinter.Invoke(Cells(1), 0, Cells(2), CellSpacing, Cells(3), CellSpacing, Cells(4), CellSpacing, Cells(5), CellSpacing, Report)
+            ReportPrinter.WriteRow(Cells(1), 0, Cells(2), CellSpacing, Cells(3), CellSpacing, Cells(4), CellSpacing, Cells(5), CellSpacing, Report)
             ' Resetting at the page limit makes the next row reprint the title and column
             ' headings.
             If LineCount = ReportSettings.PageLayout.PageLimit Then LineCount = 0

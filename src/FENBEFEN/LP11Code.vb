@@ -629,25 +629,25 @@ L2:
                         Case 0
                             ReportPrinter.WriteSectionTitle(StringTable.GetString(1116242), 0, ReportSection)
                             ReportPrinter.WriteBlankLine(ReportSection)
-                            ReportPrinter.Invoke(StringTable.GetString(913449), 0, StringTable.GetString(1116329),
+                            ReportPrinter.WriteRow(StringTable.GetString(913449), 0, StringTable.GetString(1116329),
                             0, StringTable.GetString(1116352), 0, headers(0, 1), 0, headers(0, 2), 0,
                             ReportSection)
-                            ReportPrinter.Invoke(StringTable.GetString(913449), 0, StringTable.GetString(1116367),
+                            ReportPrinter.WriteRow(StringTable.GetString(913449), 0, StringTable.GetString(1116367),
                             0, StringTable.GetString(1116390), 0, headers(1, 1), 0, headers(1, 2), 0,
                             ReportSection)
-                            ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(821983),
+                            ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(821983),
                             0, StringTable.GetString(81888), 0, headers(2, 1), 0, headers(2, 2), 0,
                             ReportSection)
                         Case 1
                             ReportPrinter.WriteSectionTitle(StringTable.GetString(1116405), 0, ReportSection)
                             ReportPrinter.WriteBlankLine(ReportSection)
-                            ReportPrinter.Invoke(StringTable.GetString(913449), 0, StringTable.GetString(1116329),
+                            ReportPrinter.WriteRow(StringTable.GetString(913449), 0, StringTable.GetString(1116329),
                             0, StringTable.GetString(1116352), 0, headers(0, 1), 0, headers(0, 2), 0,
                             ReportSection)
-                            ReportPrinter.Invoke(StringTable.GetString(913449), 0, StringTable.GetString(1116367),
+                            ReportPrinter.WriteRow(StringTable.GetString(913449), 0, StringTable.GetString(1116367),
                             0, StringTable.GetString(1116390), 0, headers(1, 1), 0, headers(1, 2), 0,
                             ReportSection)
-                            ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(821983),
+                            ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(821983),
                             0, StringTable.GetString(81903), 0, headers(2, 1), 0, headers(2, 2), 0,
                             ReportSection)
                     End Select
@@ -679,7 +679,7 @@ L2:
                     column += 1
                     cellValues(column) = ValueFormatter.FormatValue(functionRows(upperBoundRow).Coefficients(i), Labels(1))
                 End If
-                ReportPrinter.Invoke(cellValues(1), 0, cellValues(2), 0, cellValues(3), 0,
+                ReportPrinter.WriteRow(cellValues(1), 0, cellValues(2), 0, cellValues(3), 0,
                          cellValues(4), 0, cellValues(5), 0, ReportSection)
 
                 ' A break is inserted only when more variables remain. Resetting rowsInSection

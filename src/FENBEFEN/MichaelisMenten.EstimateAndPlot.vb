@@ -38,7 +38,7 @@ Partial Public NotInheritable Class MichaelisMenten
 				ReportPrinter.ApplyTabStops(CsetRuler(2), Ttype)
 
 				ReportPrinter.WriteCells(StringTable.GetString(929116), 0, StringTable.GetString(929187), 0, StringTable.GetString(929212), 0, StringTable.GetString(929305), 0, Ttype)
-				ReportPrinter.Invoke(StringTable.GetString(796405), 0, StringTable.GetString(811864), 0, StringTable.GetString(929338), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, Ttype)
+				ReportPrinter.WriteRow(StringTable.GetString(796405), 0, StringTable.GetString(811864), 0, StringTable.GetString(929338), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, Ttype)
 
 				ICol = 0 : Jcol = 0
 				ReportPrinter.ApplyFormatting(Ttype, ICol, Jcol)

@@ -92,7 +92,7 @@ Namespace FENBEFEN
                             Call ReportPrinter.ApplyTabStops(RH(2), H)
 
                             Call ReportPrinter.WriteCells(StringTable.GetString(908445), 0, StringTable.GetString(57007), 0, H)
-                            Call ReportPrinter.Invoke(StringTable.GetString(808514), 0, StringTable.GetString(647295), 0, B(1), 0, B(2), 0, B(3), 0, B(4), 0, H)
+                            Call ReportPrinter.WriteRow(StringTable.GetString(808514), 0, StringTable.GetString(647295), 0, B(1), 0, B(2), 0, B(3), 0, B(4), 0, H)
 
                             Call ReportPrinter.ApplyFormatting(H, 0, 0)
                             NView = 1
@@ -130,7 +130,7 @@ Namespace FENBEFEN
                         End If
 
                         If JC = 1 Then
-                            Call ReportPrinter.Invoke(Ln, ReportType.Dbl, ValueFormatter.FormatValue(Gr(GNum).CI(Ln).SSError, ReportType.FmtSS), ReportType.Dbl, B(1), ReportType.Dbl, B(2), ReportType.Dbl, B(3), ReportType.Dbl, B(4), ReportType.Dbl, H)
+                            Call ReportPrinter.WriteRow(Ln, ReportType.Dbl, ValueFormatter.FormatValue(Gr(GNum).CI(Ln).SSError, ReportType.FmtSS), ReportType.Dbl, B(1), ReportType.Dbl, B(2), ReportType.Dbl, B(3), ReportType.Dbl, B(4), ReportType.Dbl, H)
                         End If
                         Call ReportPrinter.ResetIfLimitReached(NView)
                     Next Ln
@@ -163,10 +163,10 @@ Namespace FENBEFEN
                     Call ReportPrinter.ApplyTabStops(RH(2), H)
 
                     Call ReportPrinter.ApplyFormatting(H, 1, 1)
-                    Call ReportPrinter.Invoke(StringTable.GetString(796405), 0, StringTable.GetString(796405), 0, StringTable.GetString(811881), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, H)
+                    Call ReportPrinter.WriteRow(StringTable.GetString(796405), 0, StringTable.GetString(796405), 0, StringTable.GetString(811881), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, H)
                     ' Both limit headings show 100 × (1 − Alpha), so Alpha 0.05 means a 95 percent
                     ' level.
-                    Call ReportPrinter.Invoke(StringTable.GetString(437238), 0, StringTable.GetString(811864), 0, StringTable.GetString(412105), 0, Format(100.0 * (1 - Gr(GNum).Alpha), "") & StringTable.GetString(912713), 0, Format(100.0 * (1 - Gr(GNum).Alpha), "") & StringTable.GetString(912713), 0, H)
+                    Call ReportPrinter.WriteRow(StringTable.GetString(437238), 0, StringTable.GetString(811864), 0, StringTable.GetString(412105), 0, Format(100.0 * (1 - Gr(GNum).Alpha), "") & StringTable.GetString(912713), 0, Format(100.0 * (1 - Gr(GNum).Alpha), "") & StringTable.GetString(912713), 0, H)
 
                     Call ReportPrinter.ApplyFormatting(H, 0, 0)
 
@@ -195,7 +195,7 @@ Namespace FENBEFEN
                             B(3) = ValueFormatter.FormatValue(Gr(GNum).Beta(I) - StdErr * Gr(GNum).StdErr(I), ReportType.FmtB)
                             B(4) = ValueFormatter.FormatValue(Gr(GNum).Beta(I) + StdErr * Gr(GNum).StdErr(I), ReportType.FmtB)
                         End If
-                        Call ReportPrinter.Invoke(Gr(GNum).BName0(I), 0, B(1), ReportType.Dbl, B(2), ReportType.Dbl, B(3), ReportType.Dbl, B(4), ReportType.Dbl, H)
+                        Call ReportPrinter.WriteRow(Gr(GNum).BName0(I), 0, B(1), ReportType.Dbl, B(2), ReportType.Dbl, B(3), ReportType.Dbl, B(4), ReportType.Dbl, H)
                     Next I
 
                     Call ReportPrinter.WriteBlankLine(H)
@@ -239,8 +239,8 @@ Namespace FENBEFEN
                     Call ReportPrinter.ApplyTabStops(RH(2), H)
 
                     Call ReportPrinter.ApplyFormatting(H, 1, 1)
-                    Call ReportPrinter.Invoke(StringTable.GetString(796405), 0, StringTable.GetString(796405), 0, StringTable.GetString(811881), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, H)
-                    Call ReportPrinter.Invoke(StringTable.GetString(437238), 0, StringTable.GetString(811864), 0, StringTable.GetString(412105), 0, Format(100.0 * (1 - Gr(GNum).Alpha), "") & StringTable.GetString(912713), 0, Format(100.0 * (1 - Gr(GNum).Alpha), "") & StringTable.GetString(912713), 0, H)
+                    Call ReportPrinter.WriteRow(StringTable.GetString(796405), 0, StringTable.GetString(796405), 0, StringTable.GetString(811881), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, H)
+                    Call ReportPrinter.WriteRow(StringTable.GetString(437238), 0, StringTable.GetString(811864), 0, StringTable.GetString(412105), 0, Format(100.0 * (1 - Gr(GNum).Alpha), "") & StringTable.GetString(912713), 0, Format(100.0 * (1 - Gr(GNum).Alpha), "") & StringTable.GetString(912713), 0, H)
 
                     Call ReportPrinter.ApplyFormatting(H, 0, 0)
 
@@ -266,7 +266,7 @@ Namespace FENBEFEN
                             B(4) = ValueFormatter.FormatValue(Gr(GNum).Vmax + StdErr * YYY, ReportType.FmtB)
                         End If
                     End If
-                    Call ReportPrinter.Invoke(Gr(GNum).BName0(1), 0, B(1), ReportType.Dbl, B(2), ReportType.Dbl, B(3), ReportType.Dbl, B(4), ReportType.Dbl, H)
+                    Call ReportPrinter.WriteRow(Gr(GNum).BName0(1), 0, B(1), ReportType.Dbl, B(2), ReportType.Dbl, B(3), ReportType.Dbl, B(4), ReportType.Dbl, H)
 
                     ReDim B(5)
                     B(1) = ValueFormatter.FormatValue(Gr(GNum).Km, ReportType.FmtB)
@@ -279,7 +279,7 @@ Namespace FENBEFEN
                             B(4) = ValueFormatter.FormatValue(Gr(GNum).Km + StdErr * YYY, ReportType.FmtB)
                         End If
                     End If
-                    Call ReportPrinter.Invoke(Gr(GNum).BName0(2), 0, B(1), ReportType.Dbl, B(2), ReportType.Dbl, B(3), ReportType.Dbl, B(4), ReportType.Dbl, H)
+                    Call ReportPrinter.WriteRow(Gr(GNum).BName0(2), 0, B(1), ReportType.Dbl, B(2), ReportType.Dbl, B(3), ReportType.Dbl, B(4), ReportType.Dbl, H)
                     Call ReportPrinter.WriteBlankLine(H)
                     Call ReportPrinter.WriteCells(StringTable.GetString(927845), 0, Gr(GNum).SumCnt, 0, StringTable.GetString(1130009), 0, Gr(GNum).MMCnt, 0, H)
                     Call ReportPrinter.WriteCells(StringTable.GetString(1130042), 0, H)
@@ -429,9 +429,9 @@ Namespace FENBEFEN
                             Call ReportPrinter.ApplyTabStops(RH(2), H)
                             Call ReportPrinter.ApplyFormatting(H, 1, 1)
 
-                            Call ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, StringTable.GetString(416322) & ReportType.CLAlpha, 0, StringTable.GetString(416393) & ReportType.CLAlpha, 0, H)
+                            Call ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, StringTable.GetString(416322) & ReportType.CLAlpha, 0, StringTable.GetString(416393) & ReportType.CLAlpha, 0, H)
 
-                            Call ReportPrinter.Invoke(StringTable.GetString(553675), 0, "", 0, "", 0, StringTable.GetString(568862), 0, StringTable.GetString(927868), 0, StringTable.GetString(927868), 0, H)
+                            Call ReportPrinter.WriteRow(StringTable.GetString(553675), 0, "", 0, "", 0, StringTable.GetString(568862), 0, StringTable.GetString(927868), 0, StringTable.GetString(927868), 0, H)
                             Call ReportPrinter.WriteRow(StringTable.GetString(808514), 0, ReportSettings.Columns(ReportType.XVar), 0, ReportSettings.Columns(ReportType.YVar), 0, StringTable.GetString(340963), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, StringTable.GetString(57007), 0, H)
                             Call ReportPrinter.ApplyFormatting(H, 0, 0)
 
@@ -786,8 +786,8 @@ Namespace FENBEFEN
                     Call ReportPrinter.SetRulerSixTabStops(RH(2), 7, 0.5, 2.0, 3.3, 4.1, 5.0, 6.3, 7.0, 0, 1, 1, 1, 1, 1, 1)
                     Call ReportPrinter.ApplyTabStops(RH(2), H)
 
-                    Call ReportPrinter.Invoke(StringTable.GetString(928181), 0, "", 0, "", 0, "", 0, StringTable.GetString(351876), 0, H)
-                    Call ReportPrinter.Invoke(StringTable.GetString(928194), 0, StringTable.GetString(797856), 0, StringTable.GetString(799415), 0, StringTable.GetString(928207), 0, StringTable.GetString(845474), 0, H)
+                    Call ReportPrinter.WriteRow(StringTable.GetString(928181), 0, "", 0, "", 0, "", 0, StringTable.GetString(351876), 0, H)
+                    Call ReportPrinter.WriteRow(StringTable.GetString(928194), 0, StringTable.GetString(797856), 0, StringTable.GetString(799415), 0, StringTable.GetString(928207), 0, StringTable.GetString(845474), 0, H)
                     Call ReportPrinter.ApplyFormatting(H, 0, 0)
 
                     ReDim B(7)
@@ -795,7 +795,7 @@ Namespace FENBEFEN
                     B(2) = ValueFormatter.FormatValue(SS, ReportType.FmtSS)
                     B(3) = ValueFormatter.FormatValue(Fstat, StringTable.GetString(562005))
                     B(4) = ValueFormatter.FormatValue(Prob, ReportType.FmtPr)
-                    Call ReportPrinter.Invoke(StringTable.GetString(352854), 0, B(1), ReportType.Dbl, B(2), ReportType.Dbl, B(3), ReportType.Dbl, B(4), ReportType.Dbl, H)
+                    Call ReportPrinter.WriteRow(StringTable.GetString(352854), 0, B(1), ReportType.Dbl, B(2), ReportType.Dbl, B(3), ReportType.Dbl, B(4), ReportType.Dbl, H)
 
                     ReDim B(7)
                     B(1) = Denom

@@ -24,7 +24,7 @@ Partial Public NotInheritable Class Props2corr2014
         For k As Integer = 0 To 1
             If chosen(k) = 0 Then Continue For
             Dim result As PrintRecords.StatResult = results(k)
-            ReportPrinter.Invoke(result.Label, 0, ValueFormatter.FormatValue(result.CI.Value, _cellRow.EstimateFormat), 0, ValueFormatter.FormatValue(result.CI.Lower, _cellRow.EstimateFormat), 0, ValueFormatter.FormatValue(result.CI.Upper, _cellRow.EstimateFormat), 0, ValueFormatter.FormatValue(result.Prob, _cellRow.ProbFormat), 0, result.Decision, 0, _document)
+            ReportPrinter.WriteRow(result.Label, 0, ValueFormatter.FormatValue(result.CI.Value, _cellRow.EstimateFormat), 0, ValueFormatter.FormatValue(result.CI.Lower, _cellRow.EstimateFormat), 0, ValueFormatter.FormatValue(result.CI.Upper, _cellRow.EstimateFormat), 0, ValueFormatter.FormatValue(result.Prob, _cellRow.ProbFormat), 0, result.Decision, 0, _document)
         Next
         ReportPrinter.WriteBlankLine(_document)
     End Sub

@@ -614,15 +614,15 @@ LabelContinue1:
                     Case 0
                         ReportPrinter.WriteSectionTitle(StringTable.GetString(1116242), 0, ReportSection)
                         ReportPrinter.WriteBlankLine(ReportSection)
-                        ReportPrinter.Invoke(StringTable.GetString(913449), 0, StringTable.GetString(1116329), 0, StringTable.GetString(1116352), 0, RowHeaders(0, 1), 0, RowHeaders(0, 2), 0, ReportSection)
-                        ReportPrinter.Invoke(StringTable.GetString(913449), 0, StringTable.GetString(1116367), 0, StringTable.GetString(1116390), 0, RowHeaders(1, 1), 0, RowHeaders(1, 2), 0, ReportSection)
-                        ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(821983), 0, StringTable.GetString(81888), 0, RowHeaders(2, 1), 0, RowHeaders(2, 2), 0, ReportSection)
+                        ReportPrinter.WriteRow(StringTable.GetString(913449), 0, StringTable.GetString(1116329), 0, StringTable.GetString(1116352), 0, RowHeaders(0, 1), 0, RowHeaders(0, 2), 0, ReportSection)
+                        ReportPrinter.WriteRow(StringTable.GetString(913449), 0, StringTable.GetString(1116367), 0, StringTable.GetString(1116390), 0, RowHeaders(1, 1), 0, RowHeaders(1, 2), 0, ReportSection)
+                        ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(821983), 0, StringTable.GetString(81888), 0, RowHeaders(2, 1), 0, RowHeaders(2, 2), 0, ReportSection)
                     Case 1
                         ReportPrinter.WriteSectionTitle(StringTable.GetString(1116405), 0, ReportSection)
                         ReportPrinter.WriteBlankLine(ReportSection)
-                        ReportPrinter.Invoke(StringTable.GetString(913449), 0, StringTable.GetString(1116329), 0, StringTable.GetString(1116352), 0, RowHeaders(0, 1), 0, RowHeaders(0, 2), 0, ReportSection)
-                        ReportPrinter.Invoke(StringTable.GetString(913449), 0, StringTable.GetString(1116367), 0, StringTable.GetString(1116390), 0, RowHeaders(1, 1), 0, RowHeaders(1, 2), 0, ReportSection)
-                        ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(821983), 0, StringTable.GetString(81903), 0, RowHeaders(2, 1), 0, RowHeaders(2, 2), 0, ReportSection)
+                        ReportPrinter.WriteRow(StringTable.GetString(913449), 0, StringTable.GetString(1116329), 0, StringTable.GetString(1116352), 0, RowHeaders(0, 1), 0, RowHeaders(0, 2), 0, ReportSection)
+                        ReportPrinter.WriteRow(StringTable.GetString(913449), 0, StringTable.GetString(1116367), 0, StringTable.GetString(1116390), 0, RowHeaders(1, 1), 0, RowHeaders(1, 2), 0, ReportSection)
+                        ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(821983), 0, StringTable.GetString(81903), 0, RowHeaders(2, 1), 0, RowHeaders(2, 2), 0, ReportSection)
                 End Select
                 ReportPrinter.ApplyFormatting(ReportSection, 0, 0)
 
@@ -650,7 +650,7 @@ LabelContinue1:
                 k = k + 1
                 cellValues(k) = ValueFormatter.FormatValue(MAT(MaxRcd).bVar(iRow), Labels(1))
             End If
-            ReportPrinter.Invoke(cellValues(1), 0, cellValues(2), 0, cellValues(3), 0, cellValues(4), 0, cellValues(5), 0, ReportSection)
+            ReportPrinter.WriteRow(cellValues(1), 0, cellValues(2), 0, cellValues(3), 0, cellValues(4), 0, cellValues(5), 0, ReportSection)
 
             ' A page break is added only when more rows follow, so none follows the last row.
             If rowsInSection >= ReportSettings.PageLayout.PageLimit And iRow < iNumVmin Then

@@ -211,9 +211,9 @@ Partial Public NotInheritable Class ReferenceIntervals
                 Next k
                 If Len(_rowValues(0)) > _maxWidth Then
                     ReportPrinter.WriteCells(_rowValues(0), 0, _report)
-                    ReportPrinter.Invoke("", 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _report)
+                    ReportPrinter.WriteRow("", 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _report)
                 Else
-                    ReportPrinter.Invoke(_rowValues(0), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _report)
+                    ReportPrinter.WriteRow(_rowValues(0), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _report)
                 End If
             Next _columnIndex
         Next _rowIndex

@@ -138,7 +138,7 @@ Partial Public NotInheritable Class ReferenceIntervals
 				ReportPrinter.ApplyTabStops(Xln2, _report)
 				ReportPrinter.WriteCells(VS, 0, VbL, 0, _report)
 				ReportPrinter.ApplyTabStops(Xln3, _report)
-				ReportPrinter.Invoke(Vstring, 0, StringTable.GetString(623777), 0, StringTable.GetString(340963), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _report)
+				ReportPrinter.WriteRow(Vstring, 0, StringTable.GetString(623777), 0, StringTable.GetString(340963), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _report)
 			Case 2
 				Dim vlatex3 As String = StringTable.GetString(1245508) & ValueFormatter.FormatValue(_alphaValue * 100, _numberFormat2) & StringTable.GetString(1245674)
 				ReportPrinter.ApplyTabStops(Xln1, _report)
@@ -146,7 +146,7 @@ Partial Public NotInheritable Class ReferenceIntervals
 				ReportPrinter.ApplyTabStops(Xln2, _report)
 				ReportPrinter.WriteCells(VS, 0, VbL, 0, _report)
 				ReportPrinter.ApplyTabStops(Xln3, _report)
-				ReportPrinter.Invoke(Vstring, 0, StringTable.GetString(623777), 0, StringTable.GetString(340963), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _report)
+				ReportPrinter.WriteRow(Vstring, 0, StringTable.GetString(623777), 0, StringTable.GetString(340963), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _report)
 		End Select
 		' Leaves formatting at 0,0 for whatever the caller writes next.
 		ReportPrinter.ApplyFormatting(_report, 0, 0)

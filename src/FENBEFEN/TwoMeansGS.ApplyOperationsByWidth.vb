@@ -22,20 +22,20 @@ Partial Public NotInheritable Class TwoMeansGS
                 ' Rows go out in the order F, MS, SS, DF, N, and each higher level adds a row
                 ' ahead of the lower ones. So level 3 writes SS, DF, N in that order. A level of 0
                 ' or below writes no row. In every call each term's value is followed by a 0.
-                If level >= 5 Then ReportPrinter.Invoke(particularF(terms(0)), 0, particularF(terms(1)), 0, particularF(terms(2)), 0, particularF(terms(3)), 0, particularF(terms(4)), 0, avTable)
-                If level >= 4 Then ReportPrinter.Invoke(particularMS(terms(0)), 0, particularMS(terms(1)), 0, particularMS(terms(2)), 0, particularMS(terms(3)), 0, particularMS(terms(4)), 0, avTable)
-                If level >= 3 Then ReportPrinter.Invoke(particularSS(terms(0)), 0, particularSS(terms(1)), 0, particularSS(terms(2)), 0, particularSS(terms(3)), 0, particularSS(terms(4)), 0, avTable)
-                If level >= 2 Then ReportPrinter.Invoke(particularDF(terms(0)), 0, particularDF(terms(1)), 0, particularDF(terms(2)), 0, particularDF(terms(3)), 0, particularDF(terms(4)), 0, avTable)
+                If level >= 5 Then ReportPrinter.WriteRow(particularF(terms(0)), 0, particularF(terms(1)), 0, particularF(terms(2)), 0, particularF(terms(3)), 0, particularF(terms(4)), 0, avTable)
+                If level >= 4 Then ReportPrinter.WriteRow(particularMS(terms(0)), 0, particularMS(terms(1)), 0, particularMS(terms(2)), 0, particularMS(terms(3)), 0, particularMS(terms(4)), 0, avTable)
+                If level >= 3 Then ReportPrinter.WriteRow(particularSS(terms(0)), 0, particularSS(terms(1)), 0, particularSS(terms(2)), 0, particularSS(terms(3)), 0, particularSS(terms(4)), 0, avTable)
+                If level >= 2 Then ReportPrinter.WriteRow(particularDF(terms(0)), 0, particularDF(terms(1)), 0, particularDF(terms(2)), 0, particularDF(terms(3)), 0, particularDF(terms(4)), 0, avTable)
                 ' The N row is written at every level of 1 or above.
-                If level >= 1 Then ReportPrinter.Invoke(particularN(terms(0)), 0, particularN(terms(1)), 0, particularN(terms(2)), 0, particularN(terms(3)), 0, particularN(terms(4)), 0, avTable)
+                If level >= 1 Then ReportPrinter.WriteRow(particularN(terms(0)), 0, particularN(terms(1)), 0, particularN(terms(2)), 0, particularN(terms(3)), 0, particularN(terms(4)), 0, avTable)
             ' Cases 6 to 8 repeat this pattern with one more term each. Keep the row order and the
             ' thresholds the same in every case so that reports of different widths line up.
             Case 6
-                If level >= 5 Then ReportPrinter.Invoke(particularF(terms(0)), 0, particularF(terms(1)), 0, particularF(terms(2)), 0, particularF(terms(3)), 0, particularF(terms(4)), 0, particularF(terms(5)), 0, avTable)
-                If level >= 4 Then ReportPrinter.Invoke(particularMS(terms(0)), 0, particularMS(terms(1)), 0, particularMS(terms(2)), 0, particularMS(terms(3)), 0, particularMS(terms(4)), 0, particularMS(terms(5)), 0, avTable)
-                If level >= 3 Then ReportPrinter.Invoke(particularSS(terms(0)), 0, particularSS(terms(1)), 0, particularSS(terms(2)), 0, particularSS(terms(3)), 0, particularSS(terms(4)), 0, particularSS(terms(5)), 0, avTable)
-                If level >= 2 Then ReportPrinter.Invoke(particularDF(terms(0)), 0, particularDF(terms(1)), 0, particularDF(terms(2)), 0, particularDF(terms(3)), 0, particularDF(terms(4)), 0, particularDF(terms(5)), 0, avTable)
-                If level >= 1 Then ReportPrinter.Invoke(particularN(terms(0)), 0, particularN(terms(1)), 0, particularN(terms(2)), 0, particularN(terms(3)), 0, particularN(terms(4)), 0, particularN(terms(5)), 0, avTable)
+                If level >= 5 Then ReportPrinter.WriteRow(particularF(terms(0)), 0, particularF(terms(1)), 0, particularF(terms(2)), 0, particularF(terms(3)), 0, particularF(terms(4)), 0, particularF(terms(5)), 0, avTable)
+                If level >= 4 Then ReportPrinter.WriteRow(particularMS(terms(0)), 0, particularMS(terms(1)), 0, particularMS(terms(2)), 0, particularMS(terms(3)), 0, particularMS(terms(4)), 0, particularMS(terms(5)), 0, avTable)
+                If level >= 3 Then ReportPrinter.WriteRow(particularSS(terms(0)), 0, particularSS(terms(1)), 0, particularSS(terms(2)), 0, particularSS(terms(3)), 0, particularSS(terms(4)), 0, particularSS(terms(5)), 0, avTable)
+                If level >= 2 Then ReportPrinter.WriteRow(particularDF(terms(0)), 0, particularDF(terms(1)), 0, particularDF(terms(2)), 0, particularDF(terms(3)), 0, particularDF(terms(4)), 0, particularDF(terms(5)), 0, avTable)
+                If level >= 1 Then ReportPrinter.WriteRow(particularN(terms(0)), 0, particularN(terms(1)), 0, particularN(terms(2)), 0, particularN(terms(3)), 0, particularN(terms(4)), 0, particularN(terms(5)), 0, avTable)
             Case 7
                 If level >= 5 Then ReportPrinter.WriteRow(particularF(terms(0)), 0, particularF(terms(1)), 0, particularF(terms(2)), 0, particularF(terms(3)), 0, particularF(terms(4)), 0, particularF(terms(5)), 0, particularF(terms(6)), 0, avTable)
                 If level >= 4 Then ReportPrinter.WriteRow(particularMS(terms(0)), 0, particularMS(terms(1)), 0, particularMS(terms(2)), 0, particularMS(terms(3)), 0, particularMS(terms(4)), 0, particularMS(terms(5)), 0, particularMS(terms(6)), 0, avTable)

@@ -49,8 +49,8 @@ Partial Public NotInheritable Class TwoMeansGS
                 SHdr = {StringTable.GetString(553478), StringTable.GetString(585775), StringTable.GetString(894855), StringTable.GetString(351974), "", "", "", "", "", ""}
                 Hdr = {StringTable.GetString(191256), StringTable.GetString(363750), StringTable.GetString(817308), StringTable.GetString(879567), StringTable.GetString(805212), "", "", "", "", ""}
                 ReportPrinter.WriteBlankLine(_report)
-                Call ReportPrinter.Invoke(SHdr(0), 0, SHdr(1), 0, SHdr(2), 0, SHdr(3), 0, SHdr(4), 0, _report)
-                Call ReportPrinter.Invoke(Hdr(0), 0, Hdr(1), 0, Hdr(2), 0, Hdr(3), 0, Hdr(4), 0, _report)
+                Call ReportPrinter.WriteRow(SHdr(0), 0, SHdr(1), 0, SHdr(2), 0, SHdr(3), 0, SHdr(4), 0, _report)
+                Call ReportPrinter.WriteRow(Hdr(0), 0, Hdr(1), 0, Hdr(2), 0, Hdr(3), 0, Hdr(4), 0, _report)
                 Call ReportPrinter.ApplyFormatting(_report, 0, 0)
             End If
 
@@ -125,7 +125,7 @@ Partial Public NotInheritable Class TwoMeansGS
 
             NumberRows = NumberRows + 1
 
-            Call ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _report)
+            Call ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _report)
 
             'CALL PAGE STOP
             If (ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit) Then NumberRows = 0

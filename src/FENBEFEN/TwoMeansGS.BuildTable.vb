@@ -52,13 +52,13 @@ Partial Public NotInheritable Class TwoMeansGS
 
                 ReportPrinter.SetRulerSixTabStops(R, 7, 0.5, 2.2, 3.9, 5.8, 7.7, 7.8, 7.9, 0, 1, 1, 1, 1, 1, 1)
                 ReportPrinter.ApplyTabStops(R, _report)
-                ReportPrinter.Invoke("", 0, StringTable.GetString(1324343), 0, StringTable.GetString(1324378), 0, StringTable.GetString(1324411), 0, StringTable.GetString(1324460), 0, _report)
+                ReportPrinter.WriteRow("", 0, StringTable.GetString(1324343), 0, StringTable.GetString(1324378), 0, StringTable.GetString(1324411), 0, StringTable.GetString(1324460), 0, _report)
 
                 ' These nine tab stops line up with the nine column headings below and the nine
                 ' values written in each row.
                 ReportPrinter.SetRulerEightTabStops(R, 9, 0.5, 1.5, 2.2, 3.1, 3.9, 4.9, 5.8, 6.8, 7.7, 0, 1, 1, 1, 1, 1, 1, 1, 1)
                 ReportPrinter.ApplyTabStops(R, _report)
-                ReportPrinter.Invoke(StringTable.GetString(191256), 0, StringTable.GetString(1236333), 0, StringTable.GetString(1236338), 0, StringTable.GetString(1316049), 0, StringTable.GetString(1316062), 0, StringTable.GetString(1324505), 0, StringTable.GetString(1324510), 0, StringTable.GetString(808044), 0, StringTable.GetString(1324515), 0, _report)
+                ReportPrinter.WriteRow(StringTable.GetString(191256), 0, StringTable.GetString(1236333), 0, StringTable.GetString(1236338), 0, StringTable.GetString(1316049), 0, StringTable.GetString(1316062), 0, StringTable.GetString(1324505), 0, StringTable.GetString(1324510), 0, StringTable.GetString(808044), 0, StringTable.GetString(1324515), 0, _report)
                 ReportPrinter.ApplyFormatting(_report, 0, 0)
             End If
 
@@ -88,7 +88,7 @@ Partial Public NotInheritable Class TwoMeansGS
             End With
             Count += 1
             ' Each row value is passed with a 0 after it, the same pattern as the heading calls.
-            ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, _rowValues(7), 0, _rowValues(8), 0, _rowValues(9), 0, _report)
+            ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, _rowValues(7), 0, _rowValues(8), 0, _rowValues(9), 0, _report)
             ' Once the page limit is reached, zeroing Count makes the next row reprint the title
             ' and column headings.
             If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit Then

@@ -67,11 +67,11 @@ ShowtheLine:
                 Hdr4 = New String() {Reporting.StringTable.GetString(553478), Reporting.StringTable.GetString(191267), Reporting.StringTable.GetString(797452), Reporting.StringTable.GetString(797452), Reporting.StringTable.GetString(797452), Reporting.StringTable.GetString(797452), Reporting.StringTable.GetString(797452), Reporting.StringTable.GetString(797452), "", "", "", "", "", ""}
                 Hdr5 = New String() {Reporting.StringTable.GetString(191256), Reporting.StringTable.GetString(1324249), Reporting.StringTable.GetString(1324879), Reporting.StringTable.GetString(1324879), Reporting.StringTable.GetString(1324879), Reporting.StringTable.GetString(1324879), Reporting.StringTable.GetString(1324879), Reporting.StringTable.GetString(1324879), "", "", "", "", "", ""}
                 Reporting.ReportPrinter.WriteBlankLine(_report)
-                Reporting.ReportPrinter.Invoke(Hdr1(0), 0, Hdr1(1), 0, Hdr1(2), 0, Hdr1(3), 0, Hdr1(4), 0, Hdr1(5), 0, Hdr1(6), 0, Hdr1(7), 0, Hdr1(8), 0, _report)
-                Reporting.ReportPrinter.Invoke(Hdr2(0), 0, Hdr2(1), 0, Hdr2(2), 0, Hdr2(3), 0, Hdr2(4), 0, Hdr2(5), 0, Hdr2(6), 0, Hdr2(7), 0, Hdr2(8), 0, _report)
-                Reporting.ReportPrinter.Invoke(Hdr3(0), 0, Hdr3(1), 0, Hdr3(2), 0, Hdr3(3), 0, Hdr3(4), 0, Hdr3(5), 0, Hdr3(6), 0, Hdr3(7), 0, Hdr3(8), 0, _report)
-                Reporting.ReportPrinter.Invoke(Hdr4(0), 0, Hdr4(1), 0, Hdr4(2), 0, Hdr4(3), 0, Hdr4(4), 0, Hdr4(5), 0, Hdr4(6), 0, Hdr4(7), 0, Hdr4(8), 0, _report)
-                Reporting.ReportPrinter.Invoke(Hdr5(0), 0, Hdr5(1), 0, Hdr5(2), 0, Hdr5(3), 0, Hdr5(4), 0, Hdr5(5), 0, Hdr5(6), 0, Hdr5(7), 0, Hdr5(8), 0, _report)
+                Reporting.ReportPrinter.WriteRow(Hdr1(0), 0, Hdr1(1), 0, Hdr1(2), 0, Hdr1(3), 0, Hdr1(4), 0, Hdr1(5), 0, Hdr1(6), 0, Hdr1(7), 0, Hdr1(8), 0, _report)
+                Reporting.ReportPrinter.WriteRow(Hdr2(0), 0, Hdr2(1), 0, Hdr2(2), 0, Hdr2(3), 0, Hdr2(4), 0, Hdr2(5), 0, Hdr2(6), 0, Hdr2(7), 0, Hdr2(8), 0, _report)
+                Reporting.ReportPrinter.WriteRow(Hdr3(0), 0, Hdr3(1), 0, Hdr3(2), 0, Hdr3(3), 0, Hdr3(4), 0, Hdr3(5), 0, Hdr3(6), 0, Hdr3(7), 0, Hdr3(8), 0, _report)
+                Reporting.ReportPrinter.WriteRow(Hdr4(0), 0, Hdr4(1), 0, Hdr4(2), 0, Hdr4(3), 0, Hdr4(4), 0, Hdr4(5), 0, Hdr4(6), 0, Hdr4(7), 0, Hdr4(8), 0, _report)
+                Reporting.ReportPrinter.WriteRow(Hdr5(0), 0, Hdr5(1), 0, Hdr5(2), 0, Hdr5(3), 0, Hdr5(4), 0, Hdr5(5), 0, Hdr5(6), 0, Hdr5(7), 0, Hdr5(8), 0, _report)
                 Reporting.ReportPrinter.ApplyFormatting(_report, 0, 0)
                 ' The heading block counts as 7 lines toward ZZ.
                 ZZ = ZZ + 7

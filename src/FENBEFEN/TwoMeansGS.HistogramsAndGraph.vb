@@ -72,7 +72,7 @@ Partial Public NotInheritable Class TwoMeansGS
 
         Reporting.ReportPrinter.WriteCells(Reporting.StringTable.GetString(929116), 0, Reporting.StringTable.GetString(929187), 0, Reporting.StringTable.GetString(929212), 0, Reporting.StringTable.GetString(929305), 0, _report)
 
-        Reporting.ReportPrinter.Invoke(Reporting.StringTable.GetString(796405), 0, Reporting.StringTable.GetString(811864), 0, Reporting.StringTable.GetString(929338), 0, Reporting.StringTable.GetString(84070), 0, Reporting.StringTable.GetString(84133), 0, _report)
+        Reporting.ReportPrinter.WriteRow(Reporting.StringTable.GetString(796405), 0, Reporting.StringTable.GetString(811864), 0, Reporting.StringTable.GetString(929338), 0, Reporting.StringTable.GetString(84070), 0, Reporting.StringTable.GetString(84133), 0, _report)
 
         Reporting.ReportPrinter.ApplyFormatting(_report, 0, 0)
 
@@ -106,7 +106,7 @@ Partial Public NotInheritable Class TwoMeansGS
 
             Reporting.ReportPrinter.WriteCells(Reporting.StringTable.GetString(929116), 0, Reporting.StringTable.GetString(929187), 0, Reporting.StringTable.GetString(929212), 0, Reporting.StringTable.GetString(929305), 0, _report)
 
-            Reporting.ReportPrinter.Invoke(Reporting.StringTable.GetString(796405), 0, Reporting.StringTable.GetString(811864), 0, Reporting.StringTable.GetString(929338), 0, Reporting.StringTable.GetString(84070), 0, Reporting.StringTable.GetString(84133), 0, _report)
+            Reporting.ReportPrinter.WriteRow(Reporting.StringTable.GetString(796405), 0, Reporting.StringTable.GetString(811864), 0, Reporting.StringTable.GetString(929338), 0, Reporting.StringTable.GetString(84070), 0, Reporting.StringTable.GetString(84133), 0, _report)
 
             Reporting.ReportPrinter.ApplyFormatting(_report, 0, 0)
         End If
@@ -132,7 +132,7 @@ Partial Public NotInheritable Class TwoMeansGS
 
             Reporting.ReportPrinter.WriteCells(Reporting.StringTable.GetString(929116), 0, Reporting.StringTable.GetString(929187), 0, Reporting.StringTable.GetString(929212), 0, Reporting.StringTable.GetString(929305), 0, _report)
 
-            Reporting.ReportPrinter.Invoke(Reporting.StringTable.GetString(796405), 0, Reporting.StringTable.GetString(811864), 0, Reporting.StringTable.GetString(929338), 0, Reporting.StringTable.GetString(84070), 0, Reporting.StringTable.GetString(84133), 0, _report)
+            Reporting.ReportPrinter.WriteRow(Reporting.StringTable.GetString(796405), 0, Reporting.StringTable.GetString(811864), 0, Reporting.StringTable.GetString(929338), 0, Reporting.StringTable.GetString(84070), 0, Reporting.StringTable.GetString(84133), 0, _report)
             Reporting.ReportPrinter.ApplyFormatting(_report, 0, 0)
         End If
         Reporting.HypothesisTests.WriteDetailTable(Reporting.StringTable.GetString(1316062), FirstLabel, SecondLabel,
@@ -157,7 +157,7 @@ Partial Public NotInheritable Class TwoMeansGS
 
             Reporting.ReportPrinter.WriteCells(Reporting.StringTable.GetString(929116), 0, Reporting.StringTable.GetString(929187), 0, Reporting.StringTable.GetString(929212), 0, Reporting.StringTable.GetString(929305), 0, _report)
 
-            Reporting.ReportPrinter.Invoke(Reporting.StringTable.GetString(796405), 0, Reporting.StringTable.GetString(811864), 0, Reporting.StringTable.GetString(929338), 0, Reporting.StringTable.GetString(84070), 0, Reporting.StringTable.GetString(84133), 0, _report)
+            Reporting.ReportPrinter.WriteRow(Reporting.StringTable.GetString(796405), 0, Reporting.StringTable.GetString(811864), 0, Reporting.StringTable.GetString(929338), 0, Reporting.StringTable.GetString(84070), 0, Reporting.StringTable.GetString(84133), 0, _report)
 
             Reporting.ReportPrinter.ApplyFormatting(_report, 0, 0)
         End If

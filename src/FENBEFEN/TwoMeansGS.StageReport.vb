@@ -83,10 +83,10 @@ Partial Public NotInheritable Class TwoMeansGS
                     Call ReportPrinter.WriteCells("", 0, StringTable.GetString(804620), 0, StringTable.GetString(1329195), 0, StringTable.GetString(821234), 0, _report)
                     Call ReportPrinter.SetRulerSixTabStops(AS1, 7, 0.5, 2.1, 3.2, 5.2, 6.2, 6.25, 6.9, 0, 1, 1, 1, 1, 1, 1)
                     Call ReportPrinter.ApplyTabStops(AS1, _report)
-                    Call ReportPrinter.Invoke("", 0, StringTable.GetString(808044), 0, StringTable.GetString(810189), 0, StringTable.GetString(1245508) & ExtraLabel & StringTable.GetString(1329276), 0, StringTable.GetString(810189), 0, _report)
+                    Call ReportPrinter.WriteRow("", 0, StringTable.GetString(808044), 0, StringTable.GetString(810189), 0, StringTable.GetString(1245508) & ExtraLabel & StringTable.GetString(1329276), 0, StringTable.GetString(810189), 0, _report)
                     Call ReportPrinter.SetRulerSixTabStops(AS1, 7, 0.5, 2.1, 3.2, 4.2, 5.2, 6.2, 6.9, 0, 1, 1, 1, 1, 1, 1)
                     Call ReportPrinter.ApplyTabStops(AS1, _report)
-                    Call ReportPrinter.Invoke(StringTable.GetString(191256), 0, StringTable.GetString(1329313), 0, StringTable.GetString(808044), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, StringTable.GetString(817308), 0, _report)
+                    Call ReportPrinter.WriteRow(StringTable.GetString(191256), 0, StringTable.GetString(1329313), 0, StringTable.GetString(808044), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, StringTable.GetString(817308), 0, _report)
                     Call ReportPrinter.ApplyFormatting(_report, 0, 0)
                 Else
                     Call ReportPrinter.WriteCells(StringTable.GetString(1329340), 0, _report)
@@ -116,7 +116,7 @@ Partial Public NotInheritable Class TwoMeansGS
                 End With
                 ' This counts the results row written below.
                 TitleCount = TitleCount + 1
-                Call ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, _report)
+                Call ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, _report)
             End If
             Call ReportPrinter.WriteSectionBreaks(_report)
         End If

@@ -67,9 +67,9 @@ Partial Public NotInheritable Class TwoMeansGS
                     Call ReportPrinter.ApplyFormatting(_report, 1, 1)
                     Call ReportPrinter.WriteBlankLine(_report)
 
-                    Call ReportPrinter.Invoke(StringTable.GetString(893770), 0, StringTable.GetString(1320890), 0, StringTable.GetString(1320890), 0, StringTable.GetString(1320890), 0, StringTable.GetString(1320909), 0, StringTable.GetString(1320909), 0, StringTable.GetString(1320909), 0, StringTable.GetString(1320928), 0, StringTable.GetString(1320947), 0, _report)
-                    Call ReportPrinter.Invoke(StringTable.GetString(893770), 0, StringTable.GetString(1320966), 0, StringTable.GetString(1320985), 0, StringTable.GetString(1321004), 0, StringTable.GetString(1320966), 0, StringTable.GetString(1320985), 0, StringTable.GetString(1321004), 0, StringTable.GetString(1321023), 0, StringTable.GetString(1321023), 0, _report)
-                    Call ReportPrinter.Invoke(StringTable.GetString(339539), 0, StringTable.GetString(770339), 0, StringTable.GetString(770339), 0, StringTable.GetString(770339), 0, StringTable.GetString(770339), 0, StringTable.GetString(770339), 0, StringTable.GetString(770339), 0, _
+                    Call ReportPrinter.WriteRow(StringTable.GetString(893770), 0, StringTable.GetString(1320890), 0, StringTable.GetString(1320890), 0, StringTable.GetString(1320890), 0, StringTable.GetString(1320909), 0, StringTable.GetString(1320909), 0, StringTable.GetString(1320909), 0, StringTable.GetString(1320928), 0, StringTable.GetString(1320947), 0, _report)
+                    Call ReportPrinter.WriteRow(StringTable.GetString(893770), 0, StringTable.GetString(1320966), 0, StringTable.GetString(1320985), 0, StringTable.GetString(1321004), 0, StringTable.GetString(1320966), 0, StringTable.GetString(1320985), 0, StringTable.GetString(1321004), 0, StringTable.GetString(1321023), 0, StringTable.GetString(1321023), 0, _report)
+                    Call ReportPrinter.WriteRow(StringTable.GetString(339539), 0, StringTable.GetString(770339), 0, StringTable.GetString(770339), 0, StringTable.GetString(770339), 0, StringTable.GetString(770339), 0, StringTable.GetString(770339), 0, StringTable.GetString(770339), 0, _
                                    StringTable.GetString(1321042), 0, StringTable.GetString(1321042), 0, _report)
                     Call ReportPrinter.ApplyFormatting(_report, 0, 0)
                     ' The heading block counts as seven lines toward the page limit, so a page
@@ -133,7 +133,7 @@ Partial Public NotInheritable Class TwoMeansGS
                 NumTests = NumTests + 1
 
 
-                Call ReportPrinter.InvokeColored(_rowValues(1), 0, TestColors(1), _rowValues(2), 0, TestColors(2), _rowValues(3), 0, _
+                Call ReportPrinter.WriteColoredRow(_rowValues(1), 0, TestColors(1), _rowValues(2), 0, TestColors(2), _rowValues(3), 0, _
                                TestColors(3), _rowValues(4), 0, TestColors(4), _rowValues(5), 0, TestColors(5), _
                                _rowValues(6), 0, TestColors(6), _rowValues(7), 0, TestColors(7), _rowValues(8), 0, _
                                TestColors(8), _rowValues(9), 0, TestColors(9), _report)

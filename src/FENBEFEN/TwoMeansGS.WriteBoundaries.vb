@@ -78,8 +78,8 @@ Partial Public NotInheritable Class TwoMeansGS
                                 ReportPrinter.SetRulerSixTabStops(Ruler, 7, 0.5, 1.6, 2.3, 3.1, 4, 4.9, 6.9, 0, 1, 1, 1, 1, 1, 0)
                                 ReportPrinter.ApplyTabStops(Ruler, _report)
 
-                                ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(585775), 0, StringTable.GetString(183066), 0, StringTable.GetString(879567), 0, _report)
-                                ReportPrinter.Invoke(StringTable.GetString(191256), 0, StringTable.GetString(1236333), 0, StringTable.GetString(1236338), 0, StringTable.GetString(340963), 0, StringTable.GetString(879567), 0, StringTable.GetString(351974), 0, _report)
+                                ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(585775), 0, StringTable.GetString(183066), 0, StringTable.GetString(879567), 0, _report)
+                                ReportPrinter.WriteRow(StringTable.GetString(191256), 0, StringTable.GetString(1236333), 0, StringTable.GetString(1236338), 0, StringTable.GetString(340963), 0, StringTable.GetString(879567), 0, StringTable.GetString(351974), 0, _report)
 
                             Case 2, 3
 
@@ -90,7 +90,7 @@ Partial Public NotInheritable Class TwoMeansGS
                                 ReportPrinter.ApplyTabStops(Ruler, _report)
                                 ' Group headings are written under one ruler, and the column
                                 ' titles under a second ruler with a stop for each column.
-                                ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(585775), 0, StringTable.GetString(1328267), 0, StringTable.GetString(1328312), 0, _report)
+                                ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(585775), 0, StringTable.GetString(1328267), 0, StringTable.GetString(1328312), 0, _report)
 
                                 ReportPrinter.SetRulerEightTabStops(Ruler, 9, 0.5, 1.6, 2.3, 3.1, 4.1, 5, 6, 6.9, 7, 0, 1, 1, 1, 1, 1, 1, 1, 1)
                                 ReportPrinter.ApplyTabStops(Ruler, _report)
@@ -100,7 +100,7 @@ Partial Public NotInheritable Class TwoMeansGS
                             Case 4
                                 ReportPrinter.SetRulerEightTabStops(Ruler, 9, 0.5, 1.6, 2.3, 3.1, 5, 6.9, 7, 7.1, 7.2, 0, 1, 1, 1, 1, 1, 1, 0, 0)
                                 ReportPrinter.ApplyTabStops(Ruler, _report)
-                                ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(585775), 0, StringTable.GetString(1328357), 0, StringTable.GetString(1328400), 0, _report)
+                                ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(585775), 0, StringTable.GetString(1328357), 0, StringTable.GetString(1328400), 0, _report)
                                 ReportPrinter.SetRulerEightTabStops(Ruler, 9, 0.5, 1.6, 2.3, 3.1, 4.1, 5, 6, 6.9, 7, 0, 1, 1, 1, 1, 1, 1, 1, 1)
                                 ReportPrinter.ApplyTabStops(Ruler, _report)
                                 ReportPrinter.WriteRow(StringTable.GetString(191256), 0, StringTable.GetString(1236333), 0, StringTable.GetString(1236338), 0, StringTable.GetString(340963), 0, StringTable.GetString(879567), 0, StringTable.GetString(351974), 0,
@@ -117,9 +117,9 @@ Partial Public NotInheritable Class TwoMeansGS
                                 ' the row columns swap tails. Keep this order in step with the
                                 ' assignments to slots 4 to 11.
                                 If _looks(0).AlternativeHypo = 2 Then
-                                    ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, StringTable.GetString(1328443), 0, StringTable.GetString(1328500), 0, _report)
+                                    ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, StringTable.GetString(1328443), 0, StringTable.GetString(1328500), 0, _report)
                                 Else
-                                    ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, StringTable.GetString(1328500), 0, StringTable.GetString(1328443), 0, _report)
+                                    ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, StringTable.GetString(1328500), 0, StringTable.GetString(1328443), 0, _report)
                                 End If
 
                                 ReportPrinter.SetRulerEightTabStops(Ruler, 9, 0.5, 1.4, 1.95, 2.55, 3.85, 5.05, 6.35, 7.55, 7.7, 0, 1, 1, 1, 1, 1, 1, 1, 1)
@@ -135,7 +135,7 @@ Partial Public NotInheritable Class TwoMeansGS
                             Case 7
                                 ReportPrinter.SetRulerEightTabStops(Ruler, 9, 0.5, 1.6, 2.3, 3.1, 5, 6.9, 7, 7.1, 7.2, 0, 1, 1, 1, 1, 1, 1, 0, 0)
                                 ReportPrinter.ApplyTabStops(Ruler, _report)
-                                ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(585775), 0, StringTable.GetString(1328357), 0, StringTable.GetString(1328400), 0, _report)
+                                ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(585775), 0, StringTable.GetString(1328357), 0, StringTable.GetString(1328400), 0, _report)
                                 ReportPrinter.SetRulerEightTabStops(Ruler, 9, 0.5, 1.6, 2.3, 3.1, 4.1, 5, 6, 6.9, 7, 0, 1, 1, 1, 1, 1, 1, 1, 1)
                                 ReportPrinter.ApplyTabStops(Ruler, _report)
                                 ReportPrinter.WriteRow(StringTable.GetString(191256), 0, StringTable.GetString(1236333), 0, StringTable.GetString(1236338), 0, StringTable.GetString(340963), 0, StringTable.GetString(879567), 0, StringTable.GetString(351974), 0,
@@ -147,9 +147,9 @@ Partial Public NotInheritable Class TwoMeansGS
                                 ReportPrinter.SetRulerSixTabStops(Ruler, 7, 0.5, 1.4, 1.95, 2.55, 5.05, 7.55, 7.6, 0, 1, 1, 1, 1, 1, 1)
                                 ReportPrinter.ApplyTabStops(Ruler, _report)
                                 If _looks(0).AlternativeHypo = 2 Then
-                                    ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, StringTable.GetString(1328443), 0, StringTable.GetString(1328500), 0, _report)
+                                    ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, StringTable.GetString(1328443), 0, StringTable.GetString(1328500), 0, _report)
                                 Else
-                                    ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, StringTable.GetString(1328500), 0, StringTable.GetString(1328443), 0, _report)
+                                    ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, StringTable.GetString(1328500), 0, StringTable.GetString(1328443), 0, _report)
                                 End If
 
                                 ReportPrinter.SetRulerEightTabStops(Ruler, 9, 0.5, 1.4, 1.95, 2.55, 3.85, 5.05, 6.35, 7.55, 7.7, 0, 1, 1, 1, 1, 1, 1, 1, 1)
@@ -205,7 +205,7 @@ Partial Public NotInheritable Class TwoMeansGS
                                 End If
                                 _rowValues(5) = EvaluateCell(K, stage, 0.8, PropsFormat)
                             End With
-                            ReportPrinter.Invoke(_rowValues(0), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _report)
+                            ReportPrinter.WriteRow(_rowValues(0), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _report)
                         Case 2, 3
                             With _looks(stage)
                                 ' The forced alternative is applied again here, so the column

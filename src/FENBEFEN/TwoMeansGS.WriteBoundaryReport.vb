@@ -54,7 +54,7 @@ Partial Public NotInheritable Class TwoMeansGS
                         ReportPrinter.SetRulerSixTabStops(Ruler, 7, 0.5, 1.8, 2.8, 3.9, 4.3, 6.35, 6.9, 0, 1, 1, 1, 0, 0, 0)
                         ReportPrinter.ApplyTabStops(Ruler, _report)
                         ReportPrinter.WriteCells("", 0, StringTable.GetString(585775), 0, StringTable.GetString(183066), 0, StringTable.GetString(191267), 0, _report)
-                        ReportPrinter.Invoke(StringTable.GetString(191256), 0, StringTable.GetString(817308), 0, StringTable.GetString(879567), 0, StringTable.GetString(220365), 0, StringTable.GetString(805212), 0, _report)
+                        ReportPrinter.WriteRow(StringTable.GetString(191256), 0, StringTable.GetString(817308), 0, StringTable.GetString(879567), 0, StringTable.GetString(220365), 0, StringTable.GetString(805212), 0, _report)
                     Case 2, 3
                         If _looks(0).GSDesign = 2 Then
                             ' Designs 2, 5 and 8 force AlternativeHypo to 2 on the shared
@@ -71,14 +71,14 @@ Partial Public NotInheritable Class TwoMeansGS
                         ReportPrinter.WriteCells("", 0, StringTable.GetString(585775), 0, StringTable.GetString(1322876), 0, StringTable.GetString(191267), 0, _report)
                         ReportPrinter.SetRulerEightTabStops(Ruler, 9, 0.5, 1.7, 2.7, 3.6, 4.7, 5.1, 6.15, 6.35, 7.0#, 0, 1, 1, 1, 1, 0, 0, 0, 0)
                         ReportPrinter.ApplyTabStops(Ruler, _report)
-                        ReportPrinter.Invoke(StringTable.GetString(191256), 0, StringTable.GetString(817308), 0, StringTable.GetString(1322917), 0, StringTable.GetString(1322938), 0, StringTable.GetString(220365), 0, StringTable.GetString(805212), 0, _report)
+                        ReportPrinter.WriteRow(StringTable.GetString(191256), 0, StringTable.GetString(817308), 0, StringTable.GetString(1322917), 0, StringTable.GetString(1322938), 0, StringTable.GetString(220365), 0, StringTable.GetString(805212), 0, _report)
                     Case 4
                         ReportPrinter.SetRulerSixTabStops(Ruler, 7, 0.5, 1.7, 3.6, 4.7, 6.25, 6.35, 6.9, 0, 1, 1, 1, 1, 0, 0)
                         ReportPrinter.ApplyTabStops(Ruler, _report)
                         ReportPrinter.WriteCells("", 0, StringTable.GetString(585775), 0, StringTable.GetString(1322876), 0, StringTable.GetString(191267), 0, _report)
                         ReportPrinter.SetRulerEightTabStops(Ruler, 9, 0.5, 1.7, 2.7, 3.6, 4.7, 5.1, 6.15, 6.35, 7.0#, 0, 1, 1, 1, 1, 0, 0, 0, 0)
                         ReportPrinter.ApplyTabStops(Ruler, _report)
-                        ReportPrinter.Invoke(StringTable.GetString(191256), 0, StringTable.GetString(817308), 0, StringTable.GetString(183066), 0, StringTable.GetString(183110), 0, StringTable.GetString(220365), 0, StringTable.GetString(805212), 0, _report)
+                        ReportPrinter.WriteRow(StringTable.GetString(191256), 0, StringTable.GetString(817308), 0, StringTable.GetString(183066), 0, StringTable.GetString(183110), 0, StringTable.GetString(220365), 0, StringTable.GetString(805212), 0, _report)
                     Case 5, 6
                         If _looks(0).GSDesign = 5 Then
                             _looks(0).AlternativeHypo = 2
@@ -94,17 +94,17 @@ Partial Public NotInheritable Class TwoMeansGS
                         End If
                         ReportPrinter.SetRulerSixTabStops(Ruler, 7, 0.5, 1.5, 3.1, 3.8, 5.4, 6.25, 6.9, 0, 1, 1, 1, 1, 1, 0)
                         ReportPrinter.ApplyTabStops(Ruler, _report)
-                        ReportPrinter.Invoke("", 0, StringTable.GetString(585775), 0, StringTable.GetString(1324073), 0, StringTable.GetString(585775), 0, StringTable.GetString(1324073), 0, StringTable.GetString(191267), 0, _report)
+                        ReportPrinter.WriteRow("", 0, StringTable.GetString(585775), 0, StringTable.GetString(1324073), 0, StringTable.GetString(585775), 0, StringTable.GetString(1324073), 0, StringTable.GetString(191267), 0, _report)
                         ReportPrinter.SetRulerEightTabStops(Ruler, 9, 0.5, 1.5, 2.3, 3.1, 3.8, 4.6, 5.4, 6.25, 6.4, 0, 1, 1, 1, 1, 1, 1, 1, 0)
                         ReportPrinter.ApplyTabStops(Ruler, _report)
-                        ReportPrinter.Invoke(StringTable.GetString(191256), 0, StringTable.GetString(817308), 0, StringTable.GetString(1322917), 0, StringTable.GetString(1323120), 0, StringTable.GetString(817308), 0, StringTable.GetString(1322938), 0, StringTable.GetString(1323141), 0, StringTable.GetString(220365), 0, StringTable.GetString(805212), 0, _report)
+                        ReportPrinter.WriteRow(StringTable.GetString(191256), 0, StringTable.GetString(817308), 0, StringTable.GetString(1322917), 0, StringTable.GetString(1323120), 0, StringTable.GetString(817308), 0, StringTable.GetString(1322938), 0, StringTable.GetString(1323141), 0, StringTable.GetString(220365), 0, StringTable.GetString(805212), 0, _report)
                     Case 7
                         ReportPrinter.SetRulerSixTabStops(Ruler, 7, 0.5, 1.7, 3.6, 4.7, 6.25, 6.35, 6.9, 0, 1, 1, 1, 1, 0, 0)
                         ReportPrinter.ApplyTabStops(Ruler, _report)
                         ReportPrinter.WriteCells("", 0, StringTable.GetString(585775), 0, StringTable.GetString(1322876), 0, StringTable.GetString(191267), 0, _report)
                         ReportPrinter.SetRulerEightTabStops(Ruler, 9, 0.5, 1.7, 2.7, 3.6, 4.7, 5.1, 6.15, 6.35, 7.0#, 0, 1, 1, 1, 1, 0, 0, 0, 0)
                         ReportPrinter.ApplyTabStops(Ruler, _report)
-                        ReportPrinter.Invoke(StringTable.GetString(191256), 0, StringTable.GetString(817308), 0, StringTable.GetString(183066), 0, StringTable.GetString(183110), 0, StringTable.GetString(220365), 0, StringTable.GetString(805212), 0, _report)
+                        ReportPrinter.WriteRow(StringTable.GetString(191256), 0, StringTable.GetString(817308), 0, StringTable.GetString(183066), 0, StringTable.GetString(183110), 0, StringTable.GetString(220365), 0, StringTable.GetString(805212), 0, _report)
                     Case 8, 9
                         If _looks(0).GSDesign = 8 Then
                             _looks(0).AlternativeHypo = 2
@@ -118,10 +118,10 @@ Partial Public NotInheritable Class TwoMeansGS
                         End If
                         ReportPrinter.SetRulerSixTabStops(Ruler, 7, 0.5, 1.5, 3.1, 3.8, 5.4, 6.25, 6.9, 0, 1, 1, 1, 1, 1, 0)
                         ReportPrinter.ApplyTabStops(Ruler, _report)
-                        ReportPrinter.Invoke("", 0, StringTable.GetString(585775), 0, StringTable.GetString(1324073), 0, StringTable.GetString(585775), 0, StringTable.GetString(1324073), 0, StringTable.GetString(191267), 0, _report)
+                        ReportPrinter.WriteRow("", 0, StringTable.GetString(585775), 0, StringTable.GetString(1324073), 0, StringTable.GetString(585775), 0, StringTable.GetString(1324073), 0, StringTable.GetString(191267), 0, _report)
                         ReportPrinter.SetRulerEightTabStops(Ruler, 9, 0.5, 1.5, 2.3, 3.1, 3.8, 4.6, 5.4, 6.25, 6.4, 0, 1, 1, 1, 1, 1, 1, 1, 0)
                         ReportPrinter.ApplyTabStops(Ruler, _report)
-                        ReportPrinter.Invoke(StringTable.GetString(191256), 0, StringTable.GetString(817308), 0, StringTable.GetString(1322917), 0, StringTable.GetString(1323120), 0, StringTable.GetString(817308), 0, StringTable.GetString(1322938), 0, StringTable.GetString(1323141), 0, StringTable.GetString(220365), 0, StringTable.GetString(805212), 0, _report)
+                        ReportPrinter.WriteRow(StringTable.GetString(191256), 0, StringTable.GetString(817308), 0, StringTable.GetString(1322917), 0, StringTable.GetString(1323120), 0, StringTable.GetString(817308), 0, StringTable.GetString(1322938), 0, StringTable.GetString(1323141), 0, StringTable.GetString(220365), 0, StringTable.GetString(805212), 0, _report)
                 End Select
                 ReportPrinter.ApplyFormatting(_report, 0, 0)
             End If
@@ -207,7 +207,7 @@ Partial Public NotInheritable Class TwoMeansGS
                             _rowValues(1) = ""
                             _rowValues(4) = ""
                         End If
-                        ReportPrinter.Invoke(_rowValues(0), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _report)
+                        ReportPrinter.WriteRow(_rowValues(0), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _report)
                     End With
                 Case 2, 3
                     With _looks(WhichCI)
@@ -276,7 +276,7 @@ Partial Public NotInheritable Class TwoMeansGS
                             _rowValues(1) = ""
                             _rowValues(5) = ""
                         End If
-                        ReportPrinter.Invoke(_rowValues(0), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _report)
+                        ReportPrinter.WriteRow(_rowValues(0), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _report)
                     End With
                 Case 4
                     With _looks(WhichCI)
@@ -346,7 +346,7 @@ Partial Public NotInheritable Class TwoMeansGS
                             _rowValues(1) = ""
                             _rowValues(5) = ""
                         End If
-                        ReportPrinter.Invoke(_rowValues(0), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _report)
+                        ReportPrinter.WriteRow(_rowValues(0), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _report)
                     End With
                 Case 5, 6
                     With _looks(WhichCI)
@@ -491,7 +491,7 @@ Partial Public NotInheritable Class TwoMeansGS
                             _rowValues(4) = ""
                             _rowValues(8) = ""
                         End If
-                        ReportPrinter.Invoke(_rowValues(0), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, _rowValues(7), 0, _rowValues(8), 0, _report)
+                        ReportPrinter.WriteRow(_rowValues(0), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, _rowValues(7), 0, _rowValues(8), 0, _report)
                     End With
                 Case 7
                     With _looks(WhichCI)
@@ -557,7 +557,7 @@ Partial Public NotInheritable Class TwoMeansGS
                             _rowValues(1) = ""
                             _rowValues(5) = ""
                         End If
-                        ReportPrinter.Invoke(_rowValues(0), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _report)
+                        ReportPrinter.WriteRow(_rowValues(0), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _report)
                     End With
                 Case 8, 9
                     With _looks(WhichCI)
@@ -693,7 +693,7 @@ Partial Public NotInheritable Class TwoMeansGS
                             _rowValues(4) = ""
                             _rowValues(8) = ""
                         End If
-                        ReportPrinter.Invoke(_rowValues(0), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, _rowValues(7), 0, _rowValues(8), 0, _report)
+                        ReportPrinter.WriteRow(_rowValues(0), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, _rowValues(7), 0, _rowValues(8), 0, _report)
                     End With
             End Select
             ' Reaching the page limit zeroes FinishedFlag, which makes the next stage reprint the

@@ -56,7 +56,7 @@ Partial Public NotInheritable Class TwoMeansGS
                     ReportPrinter.SetRulerSixTabStops(R, 7, 0.5, 1.8, 2.8, 3.9, 4.3, 6.35, 6.9, 0, 1, 1, 1, 0, 0, 0)
                     ReportPrinter.ApplyTabStops(R, _report)
                     ReportPrinter.WriteCells("", 0, StringTable.GetString(585775), 0, StringTable.GetString(183066), 0, StringTable.GetString(191267), 0, _report)
-                    ReportPrinter.Invoke(StringTable.GetString(191256), 0, StringTable.GetString(340963), 0, StringTable.GetString(879567), 0, StringTable.GetString(220365), 0, StringTable.GetString(805212), 0, _report)
+                    ReportPrinter.WriteRow(StringTable.GetString(191256), 0, StringTable.GetString(340963), 0, StringTable.GetString(879567), 0, StringTable.GetString(220365), 0, StringTable.GetString(805212), 0, _report)
                 Case 2, 3
                     If _looks(0).GSDesign = 2 Then
                         ' Design 2 forces the upper alternative by setting AlternativeHypo to 2.
@@ -72,7 +72,7 @@ Partial Public NotInheritable Class TwoMeansGS
                     ReportPrinter.WriteCells("", 0, StringTable.GetString(585775), 0, StringTable.GetString(1322876), 0, StringTable.GetString(191267), 0, _report)
                     ReportPrinter.SetRulerEightTabStops(R, 9, 0.5, 1.7, 2.7, 3.6, 4.7, 5.1, 6.15, 6.35, 7, 0, 1, 1, 1, 1, 0, 0, 0, 0)
                     ReportPrinter.ApplyTabStops(R, _report)
-                    ReportPrinter.Invoke(StringTable.GetString(191256), 0, StringTable.GetString(340963), 0, StringTable.GetString(1322917), 0, StringTable.GetString(1322938), 0, StringTable.GetString(220365), 0, StringTable.GetString(805212), 0, _report)
+                    ReportPrinter.WriteRow(StringTable.GetString(191256), 0, StringTable.GetString(340963), 0, StringTable.GetString(1322917), 0, StringTable.GetString(1322938), 0, StringTable.GetString(220365), 0, StringTable.GetString(805212), 0, _report)
 
                 Case 4
                     ReportPrinter.SetRulerSixTabStops(R, 7, 0.5, 1.7, 3.6, 4.7, 6.25, 6.35, 6.9, 0, 1, 1, 1, 1, 0, 0)
@@ -80,7 +80,7 @@ Partial Public NotInheritable Class TwoMeansGS
                     ReportPrinter.WriteCells("", 0, StringTable.GetString(585775), 0, StringTable.GetString(1322876), 0, StringTable.GetString(191267), 0, _report)
                     ReportPrinter.SetRulerEightTabStops(R, 9, 0.5, 1.7, 2.7, 3.6, 4.7, 5.1, 6.15, 6.35, 7, 0, 1, 1, 1, 1, 0, 0, 0, 0)
                     ReportPrinter.ApplyTabStops(R, _report)
-                    ReportPrinter.Invoke(StringTable.GetString(191256), 0, StringTable.GetString(340963), 0, StringTable.GetString(183066), 0, StringTable.GetString(183110), 0, StringTable.GetString(220365), 0, StringTable.GetString(805212), 0, _report)
+                    ReportPrinter.WriteRow(StringTable.GetString(191256), 0, StringTable.GetString(340963), 0, StringTable.GetString(183066), 0, StringTable.GetString(183110), 0, StringTable.GetString(220365), 0, StringTable.GetString(805212), 0, _report)
 
                 Case 5, 6
                     If _looks(0).GSDesign = 5 Then
@@ -98,10 +98,10 @@ Partial Public NotInheritable Class TwoMeansGS
                     ' and for any other value, while the cells written beneath them keep the same
                     ' order.
                     If _looks(0).AlternativeHypo = 2 Then
-                        ReportPrinter.Invoke("", 0, StringTable.GetString(585775), 0, StringTable.GetString(1323038), 0, StringTable.GetString(1323079), 0, StringTable.GetString(191267), 0, _report)
+                        ReportPrinter.WriteRow("", 0, StringTable.GetString(585775), 0, StringTable.GetString(1323038), 0, StringTable.GetString(1323079), 0, StringTable.GetString(191267), 0, _report)
 
                     Else
-                        ReportPrinter.Invoke("", 0, StringTable.GetString(585775), 0, StringTable.GetString(1323079), 0, StringTable.GetString(1323038), 0, StringTable.GetString(191267), 0, _report)
+                        ReportPrinter.WriteRow("", 0, StringTable.GetString(585775), 0, StringTable.GetString(1323079), 0, StringTable.GetString(1323038), 0, StringTable.GetString(191267), 0, _report)
                     End If
                     ReportPrinter.SetRulerEightTabStops(R, 9, 0.5, 1.55, 2.5, 3.4, 4.3, 5.2, 6.15, 6.35, 7, 0, 1, 1, 1, 1, 1, 1, 0, 0)
                     ReportPrinter.ApplyTabStops(R, _report)
@@ -113,7 +113,7 @@ Partial Public NotInheritable Class TwoMeansGS
                     ReportPrinter.WriteCells("", 0, StringTable.GetString(585775), 0, StringTable.GetString(1322876), 0, StringTable.GetString(191267), 0, _report)
                     ReportPrinter.SetRulerEightTabStops(R, 9, 0.5, 1.7, 2.7, 3.6, 4.7, 5.1, 6.15, 6.35, 7, 0, 1, 1, 1, 1, 0, 0, 0, 0)
                     ReportPrinter.ApplyTabStops(R, _report)
-                    ReportPrinter.Invoke(StringTable.GetString(191256), 0, StringTable.GetString(340963), 0, StringTable.GetString(183066), 0, StringTable.GetString(183110), 0, StringTable.GetString(220365), 0, StringTable.GetString(805212), 0, _report)
+                    ReportPrinter.WriteRow(StringTable.GetString(191256), 0, StringTable.GetString(340963), 0, StringTable.GetString(183066), 0, StringTable.GetString(183110), 0, StringTable.GetString(220365), 0, StringTable.GetString(805212), 0, _report)
 
                 Case 8, 9
                     If _looks(0).GSDesign = 8 Then
@@ -125,9 +125,9 @@ Partial Public NotInheritable Class TwoMeansGS
                     ReportPrinter.SetRulerSixTabStops(R, 7, 0.5, 1.55, 3.4, 5.2, 6.15, 6.35, 6.9, 0, 1, 1, 1, 1, 0, 0)
                     ReportPrinter.ApplyTabStops(R, _report)
                     If _looks(0).AlternativeHypo = 2 Then
-                        ReportPrinter.Invoke("", 0, StringTable.GetString(585775), 0, StringTable.GetString(1323038), 0, StringTable.GetString(1323079), 0, StringTable.GetString(191267), 0, _report)
+                        ReportPrinter.WriteRow("", 0, StringTable.GetString(585775), 0, StringTable.GetString(1323038), 0, StringTable.GetString(1323079), 0, StringTable.GetString(191267), 0, _report)
                     Else
-                        ReportPrinter.Invoke("", 0, StringTable.GetString(585775), 0, StringTable.GetString(1323079), 0, StringTable.GetString(1323038), 0, StringTable.GetString(191267), 0, _report)
+                        ReportPrinter.WriteRow("", 0, StringTable.GetString(585775), 0, StringTable.GetString(1323079), 0, StringTable.GetString(1323038), 0, StringTable.GetString(191267), 0, _report)
                     End If
                     ReportPrinter.SetRulerEightTabStops(R, 9, 0.5, 1.55, 2.5, 3.4, 4.3, 5.2, 6.15, 6.35, 7, 0, 1, 1, 1, 1, 1, 1, 0, 0)
                     ReportPrinter.ApplyTabStops(R, _report)
@@ -196,7 +196,7 @@ Partial Public NotInheritable Class TwoMeansGS
                     _rowValues(1) = ""
                     _rowValues(4) = ""
                 End If
-                ReportPrinter.Invoke(_rowValues(0), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _report)
+                ReportPrinter.WriteRow(_rowValues(0), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _report)
             Case 2, 3
                 LU = _looks
                 NR = AEntry
@@ -242,7 +242,7 @@ Partial Public NotInheritable Class TwoMeansGS
                     _rowValues(1) = ""
                     _rowValues(5) = ""
                 End If
-                ReportPrinter.Invoke(_rowValues(0), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _report)
+                ReportPrinter.WriteRow(_rowValues(0), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _report)
 
             Case 4
                 LU = _looks
@@ -285,7 +285,7 @@ Partial Public NotInheritable Class TwoMeansGS
                     _rowValues(1) = ""
                     _rowValues(5) = ""
                 End If
-                ReportPrinter.Invoke(_rowValues(0), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _report)
+                ReportPrinter.WriteRow(_rowValues(0), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _report)
             Case 5, 6
                 LU = _looks
                 NR = AEntry
@@ -406,7 +406,7 @@ Partial Public NotInheritable Class TwoMeansGS
                     _rowValues(1) = ""
                     _rowValues(5) = ""
                 End If
-                ReportPrinter.Invoke(_rowValues(0), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _report)
+                ReportPrinter.WriteRow(_rowValues(0), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _report)
 
             Case 8, 9
                 LU = _looks

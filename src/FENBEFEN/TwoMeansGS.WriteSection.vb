@@ -106,9 +106,9 @@ Partial Public NotInheritable Class TwoMeansGS
                 izz(8) = StringTable.GetString(1324510)
 
                 ReportPrinter.WriteBlankLine(_report)
-                ReportPrinter.Invoke(iz(0), 0, iz(1), 0, iz(2), 0, iz(3), 0, iz(4), 0, iz(5), 0, iz(6), 0, iz(7), 0, iz(8), 0, _report)
-                ReportPrinter.Invoke(iz0(0), 0, iz0(1), 0, iz0(2), 0, iz0(3), 0, iz0(4), 0, iz0(5), 0, iz0(6), 0, iz0(7), 0, iz0(8), 0, _report)
-                ReportPrinter.Invoke(izz(0), 0, izz(1), 0, izz(2), 0, izz(3), 0, izz(4), 0, izz(5), 0, izz(6), 0, izz(7), 0, izz(8), 0, _report)
+                ReportPrinter.WriteRow(iz(0), 0, iz(1), 0, iz(2), 0, iz(3), 0, iz(4), 0, iz(5), 0, iz(6), 0, iz(7), 0, iz(8), 0, _report)
+                ReportPrinter.WriteRow(iz0(0), 0, iz0(1), 0, iz0(2), 0, iz0(3), 0, iz0(4), 0, iz0(5), 0, iz0(6), 0, iz0(7), 0, iz0(8), 0, _report)
+                ReportPrinter.WriteRow(izz(0), 0, izz(1), 0, izz(2), 0, izz(3), 0, izz(4), 0, izz(5), 0, izz(6), 0, izz(7), 0, izz(8), 0, _report)
                 ReportPrinter.ApplyFormatting(_report, 0, 0)
             End If
             ' A fresh array for each row keeps values from the previous stage out. W0 starts at 0,
@@ -168,7 +168,7 @@ Partial Public NotInheritable Class TwoMeansGS
             End With
 
             regpp += 1
-            ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, _rowValues(7), 0, _rowValues(8), 0, _rowValues(9), 0, _report)
+            ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, _rowValues(7), 0, _rowValues(8), 0, _rowValues(9), 0, _report)
             ' Resetting regpp makes the next stage rewrite the title and headings.
             If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit Then
                 regpp = 0

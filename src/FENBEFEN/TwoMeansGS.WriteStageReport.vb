@@ -104,9 +104,9 @@ Partial Public NotInheritable Class TwoMeansGS
                 ReportPrinter.WriteBlankLine(_report)
                 ' The headings print as three lines, TB, then TC, then TA. Only indexes 0 to 8 are
                 ' printed, to match the nine row columns.
-                ReportPrinter.Invoke(TB(0), 0, TB(1), 0, TB(2), 0, TB(3), 0, TB(4), 0, TB(5), 0, TB(6), 0, TB(7), 0, TB(8), 0, _report)
-                ReportPrinter.Invoke(TC(0), 0, TC(1), 0, TC(2), 0, TC(3), 0, TC(4), 0, TC(5), 0, TC(6), 0, TC(7), 0, TC(8), 0, _report)
-                ReportPrinter.Invoke(TA(0), 0, TA(1), 0, TA(2), 0, TA(3), 0, TA(4), 0, TA(5), 0, TA(6), 0, TA(7), 0, TA(8), 0, _report)
+                ReportPrinter.WriteRow(TB(0), 0, TB(1), 0, TB(2), 0, TB(3), 0, TB(4), 0, TB(5), 0, TB(6), 0, TB(7), 0, TB(8), 0, _report)
+                ReportPrinter.WriteRow(TC(0), 0, TC(1), 0, TC(2), 0, TC(3), 0, TC(4), 0, TC(5), 0, TC(6), 0, TC(7), 0, TC(8), 0, _report)
+                ReportPrinter.WriteRow(TA(0), 0, TA(1), 0, TA(2), 0, TA(3), 0, TA(4), 0, TA(5), 0, TA(6), 0, TA(7), 0, TA(8), 0, _report)
                 ReportPrinter.ApplyFormatting(_report, 0, 0)
             End If
             ' ReDim clears the row on every pass. Index 0 is never filled, and only indexes 1 to 8
@@ -134,7 +134,7 @@ Partial Public NotInheritable Class TwoMeansGS
                 _rowValues(I) = ValueFormatter.FormatValue(.BE.LoSpentCum(K), PowerFormat)
 
                 ROW = ROW + 1
-                ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, _rowValues(7), 0, _rowValues(8), 0, _rowValues(9), 0, _report)
+                ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, _rowValues(7), 0, _rowValues(8), 0, _rowValues(9), 0, _report)
                 ' Once the page count reaches the limit, ROW is reset so the next stage row starts
                 ' with the heading again.
                 If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit Then

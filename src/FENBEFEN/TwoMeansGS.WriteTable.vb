@@ -49,7 +49,7 @@ Partial Public NotInheritable Class TwoMeansGS
                 ReportPrinter.WriteCells(zc, 0, StringTable.GetString(1324989), 0, StringTable.GetString(1325022), 0, StringTable.GetString(1325085), 0, _report)
                 ReportPrinter.SetRulerEightTabStops(oneRR, 9, 0.5, 1.55, 2.25, 3.1, 3.9, 4.9, 5.8, 6.6, 7.6, 0, 1, 1, 1, 1, 1, 1, 1, 1)
                 ReportPrinter.ApplyTabStops(oneRR, _report)
-                ReportPrinter.Invoke(StringTable.GetString(191256), 0, StringTable.GetString(1324505), 0, StringTable.GetString(1324510), 0, StringTable.GetString(1324505), 0, StringTable.GetString(1324510), 0, StringTable.GetString(1325148), 0, StringTable.GetString(1324505), 0, StringTable.GetString(1324510), 0, StringTable.GetString(1325157), 0, _report)
+                ReportPrinter.WriteRow(StringTable.GetString(191256), 0, StringTable.GetString(1324505), 0, StringTable.GetString(1324510), 0, StringTable.GetString(1324505), 0, StringTable.GetString(1324510), 0, StringTable.GetString(1325148), 0, StringTable.GetString(1324505), 0, StringTable.GetString(1324510), 0, StringTable.GetString(1325157), 0, _report)
 
                 ReportPrinter.ApplyFormatting(_report, 0, 0)
 
@@ -105,7 +105,7 @@ Partial Public NotInheritable Class TwoMeansGS
             NumTheta = NumTheta + 1
 
             'Write line to the output database
-            ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, _rowValues(7), 0, _rowValues(8), 0, _rowValues(9), 0, _report)
+            ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, _rowValues(7), 0, _rowValues(8), 0, _rowValues(9), 0, _report)
 
             ' Once the page limit is reached, resetting NumTheta makes the next row start with a
             ' fresh heading block.

@@ -77,9 +77,9 @@ Partial Public NotInheritable Class TwoMeansGSa
                     ph(6) = StringTable.GetString(1324510)
                 End If
                 ReportPrinter.WriteBlankLine(_report)
-                ReportPrinter.Invoke(p1(0), 0, p1(1), 0, p1(2), 0, p1(3), 0, p1(4), 0, p1(5), 0, p1(6), 0, p1(7), 0, p1(8), 0, _report)
-                ReportPrinter.Invoke(p2(0), 0, p2(1), 0, p2(2), 0, p2(3), 0, p2(4), 0, p2(5), 0, p2(6), 0, p2(7), 0, p2(8), 0, _report)
-                ReportPrinter.Invoke(ph(0), 0, ph(1), 0, ph(2), 0, ph(3), 0, ph(4), 0, ph(5), 0, ph(6), 0, ph(7), 0, ph(8), 0, _report)
+                ReportPrinter.WriteRow(p1(0), 0, p1(1), 0, p1(2), 0, p1(3), 0, p1(4), 0, p1(5), 0, p1(6), 0, p1(7), 0, p1(8), 0, _report)
+                ReportPrinter.WriteRow(p2(0), 0, p2(1), 0, p2(2), 0, p2(3), 0, p2(4), 0, p2(5), 0, p2(6), 0, p2(7), 0, p2(8), 0, _report)
+                ReportPrinter.WriteRow(ph(0), 0, ph(1), 0, ph(2), 0, ph(3), 0, ph(4), 0, ph(5), 0, ph(6), 0, ph(7), 0, ph(8), 0, _report)
                 ReportPrinter.ApplyFormatting(_report, 0, 0)
             End If
             '------------------------------------------------------------- Data Table
@@ -108,7 +108,7 @@ Partial Public NotInheritable Class TwoMeansGSa
             ' Count the row before the page check so a row that reaches the limit forces a fresh
             ' header ahead of the next row.
             e = e + 1
-            ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, _rowValues(7), 0, _rowValues(8), 0, _rowValues(9), 0, _report)
+            ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, _rowValues(7), 0, _rowValues(8), 0, _rowValues(9), 0, _report)
             If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit Then e = 0
         Next ii
         ReportPrinter.WriteSectionBreaks(_report)

@@ -58,7 +58,7 @@ Partial Public NotInheritable Class TwoMeansGSa
 		Reporting.ReportPrinter.WriteBlankLine(_report)
 		Reporting.ReportPrinter.ApplyTabStops(_rulers(12), _report)
 		Reporting.ReportPrinter.WriteCells(Reporting.StringTable.GetString(929116), 0, Reporting.StringTable.GetString(929187), 0, Reporting.StringTable.GetString(929212), 0, Reporting.StringTable.GetString(929305), 0, _report)
-		Reporting.ReportPrinter.Invoke(Reporting.StringTable.GetString(796405), 0, Reporting.StringTable.GetString(811864), 0, Reporting.StringTable.GetString(929338), 0, Reporting.StringTable.GetString(84070), 0, Reporting.StringTable.GetString(84133), 0, _report)
+		Reporting.ReportPrinter.WriteRow(Reporting.StringTable.GetString(796405), 0, Reporting.StringTable.GetString(811864), 0, Reporting.StringTable.GetString(929338), 0, Reporting.StringTable.GetString(84070), 0, Reporting.StringTable.GetString(84133), 0, _report)
 		Reporting.ReportPrinter.ApplyFormatting(_report, 0, 0)
 		
 		_firstLabel = Reporting.StringTable.GetString(562005)
@@ -79,7 +79,7 @@ Partial Public NotInheritable Class TwoMeansGSa
 			Reporting.ReportPrinter.WriteBlankLine(_report)
 			Reporting.ReportPrinter.ApplyTabStops(_rulers(12), _report)
 			Reporting.ReportPrinter.WriteCells(Reporting.StringTable.GetString(929116), 0, Reporting.StringTable.GetString(929187), 0, Reporting.StringTable.GetString(929212), 0, Reporting.StringTable.GetString(929305), 0, _report)
-			Reporting.ReportPrinter.Invoke(Reporting.StringTable.GetString(796405), 0, Reporting.StringTable.GetString(811864), 0, Reporting.StringTable.GetString(929338), 0, Reporting.StringTable.GetString(84070), 0, Reporting.StringTable.GetString(84133), 0, _report)
+			Reporting.ReportPrinter.WriteRow(Reporting.StringTable.GetString(796405), 0, Reporting.StringTable.GetString(811864), 0, Reporting.StringTable.GetString(929338), 0, Reporting.StringTable.GetString(84070), 0, Reporting.StringTable.GetString(84133), 0, _report)
 			Reporting.ReportPrinter.ApplyFormatting(_report, 0, 0)
 		End If
 		
@@ -98,7 +98,7 @@ Partial Public NotInheritable Class TwoMeansGSa
 			Reporting.ReportPrinter.WriteBlankLine(_report)
 			Reporting.ReportPrinter.ApplyTabStops(_rulers(12), _report)
 			Reporting.ReportPrinter.WriteCells(Reporting.StringTable.GetString(929116), 0, Reporting.StringTable.GetString(929187), 0, Reporting.StringTable.GetString(929212), 0, Reporting.StringTable.GetString(929305), 0, _report)
-			Reporting.ReportPrinter.Invoke(Reporting.StringTable.GetString(796405), 0, Reporting.StringTable.GetString(811864), 0, Reporting.StringTable.GetString(929338), 0, Reporting.StringTable.GetString(84070), 0, Reporting.StringTable.GetString(84133), 0, _report)
+			Reporting.ReportPrinter.WriteRow(Reporting.StringTable.GetString(796405), 0, Reporting.StringTable.GetString(811864), 0, Reporting.StringTable.GetString(929338), 0, Reporting.StringTable.GetString(84070), 0, Reporting.StringTable.GetString(84133), 0, _report)
 			Reporting.ReportPrinter.ApplyFormatting(_report, 0, 0)
 		End If
 		
@@ -116,7 +116,7 @@ Partial Public NotInheritable Class TwoMeansGSa
 			Reporting.ReportPrinter.WriteBlankLine(_report)
 			Reporting.ReportPrinter.ApplyTabStops(_rulers(12), _report)
 			Reporting.ReportPrinter.WriteCells(Reporting.StringTable.GetString(929116), 0, Reporting.StringTable.GetString(929187), 0, Reporting.StringTable.GetString(929212), 0, Reporting.StringTable.GetString(929305), 0, _report)
-			Reporting.ReportPrinter.Invoke(Reporting.StringTable.GetString(796405), 0, Reporting.StringTable.GetString(811864), 0, Reporting.StringTable.GetString(929338), 0, Reporting.StringTable.GetString(84070), 0, Reporting.StringTable.GetString(84133), 0, _report)
+			Reporting.ReportPrinter.WriteRow(Reporting.StringTable.GetString(796405), 0, Reporting.StringTable.GetString(811864), 0, Reporting.StringTable.GetString(929338), 0, Reporting.StringTable.GetString(84070), 0, Reporting.StringTable.GetString(84133), 0, _report)
 			Reporting.ReportPrinter.ApplyFormatting(_report, 0, 0)
 		End If
 		

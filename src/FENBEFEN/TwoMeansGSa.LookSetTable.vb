@@ -76,15 +76,15 @@ Partial Public NotInheritable Class TwoMeansGSa
                 ReportPrinter.WriteBlankLine(_report)
                 ' Only entries 0 to 8 of each header array are printed, so the trailing empty
                 ' entries never reach the report.
-                ReportPrinter.Invoke(tstr(0), 0, tstr(1), 0, tstr(2), 0, tstr(3), 0, tstr(4), 0, _
+                ReportPrinter.WriteRow(tstr(0), 0, tstr(1), 0, tstr(2), 0, tstr(3), 0, tstr(4), 0, _
                                      tstr(5), 0, tstr(6), 0, tstr(7), 0, tstr(8), 0, _report)
-                ReportPrinter.Invoke(tstr2(0), 0, tstr2(1), 0, tstr2(2), 0, tstr2(3), 0, tstr2(4), 0, _
+                ReportPrinter.WriteRow(tstr2(0), 0, tstr2(1), 0, tstr2(2), 0, tstr2(3), 0, tstr2(4), 0, _
                                      tstr2(5), 0, tstr2(6), 0, tstr2(7), 0, tstr2(8), 0, _report)
-                ReportPrinter.Invoke(tstr3(0), 0, tstr3(1), 0, tstr3(2), 0, tstr3(3), 0, tstr3(4), 0, _
+                ReportPrinter.WriteRow(tstr3(0), 0, tstr3(1), 0, tstr3(2), 0, tstr3(3), 0, tstr3(4), 0, _
                                      tstr3(5), 0, tstr3(6), 0, tstr3(7), 0, tstr3(8), 0, _report)
-                ReportPrinter.Invoke(tstr4(0), 0, tstr4(1), 0, tstr4(2), 0, tstr4(3), 0, tstr4(4), 0, _
+                ReportPrinter.WriteRow(tstr4(0), 0, tstr4(1), 0, tstr4(2), 0, tstr4(3), 0, tstr4(4), 0, _
                                      tstr4(5), 0, tstr4(6), 0, tstr4(7), 0, tstr4(8), 0, _report)
-                ReportPrinter.Invoke(tstr5(0), 0, tstr5(1), 0, tstr5(2), 0, tstr5(3), 0, tstr5(4), 0, _
+                ReportPrinter.WriteRow(tstr5(0), 0, tstr5(1), 0, tstr5(2), 0, tstr5(3), 0, tstr5(4), 0, _
                                      tstr5(5), 0, tstr5(6), 0, tstr5(7), 0, tstr5(8), 0, _report)
                 ReportPrinter.ApplyFormatting(_report, 0, 0)
                 ' The heading counts as seven lines toward pBody.

@@ -201,9 +201,9 @@ Namespace FENBEFEN
 					dynWa29(8) = ""
 					dynWa29(9) = ""
 					ReportPrinter.WriteBlankLine(_report)
-					ReportPrinter.Invoke(dynWa30(0), 0, dynWa30(1) _
+					ReportPrinter.WriteRow(dynWa30(0), 0, dynWa30(1) _
 					, 0, dynWa30(2), 0, dynWa30(3), 0, dynWa30(4), 0, _report)
-					ReportPrinter.Invoke(dynWa29(0), 0, dynWa29(1) _
+					ReportPrinter.WriteRow(dynWa29(0), 0, dynWa29(1) _
 					, 0, dynWa29(2), 0, dynWa29(3), 0, dynWa29(4), 0, _report)
 					ReportPrinter.ApplyFormatting(_report, 0, 0)
 				End If
@@ -300,7 +300,7 @@ Namespace FENBEFEN
 					End If
 				End With
 				iwaR0 = iwaR0 + 1
-				ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _report)
+				ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _report)
 				' A full page sets iwaR0 back to 0, so the next look's row starts with a fresh
 				' title, ruler and column heads.
 				If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit Then

@@ -13,27 +13,27 @@ Partial Public NotInheritable Class TwoMeansGSa
                 ' LookType sets how many rows appear: 5 prints all five and 1 prints only the
                 ' count row. Rows go out from the sigma row down to the count row, so a lower
                 ' LookType drops the top rows first. For example, 3 prints M2, M1 and N.
-                If LookType >= 5 Then ReportPrinter.Invoke(Sig1(ColNames(0)), 0, Sig1(ColNames(1)), 0, Sig1(ColNames(2)), 0, Sig1(ColNames(3)), 0, Sig1(ColNames(4)), 0, Result)
+                If LookType >= 5 Then ReportPrinter.WriteRow(Sig1(ColNames(0)), 0, Sig1(ColNames(1)), 0, Sig1(ColNames(2)), 0, Sig1(ColNames(3)), 0, Sig1(ColNames(4)), 0, Result)
 
-                If LookType >= 4 Then ReportPrinter.Invoke(Diff(ColNames(0)), 0, Diff(ColNames(1)), 0, Diff(ColNames(2)), 0, Diff(ColNames(3)), 0, Diff(ColNames(4)), 0, Result)
+                If LookType >= 4 Then ReportPrinter.WriteRow(Diff(ColNames(0)), 0, Diff(ColNames(1)), 0, Diff(ColNames(2)), 0, Diff(ColNames(3)), 0, Diff(ColNames(4)), 0, Result)
 
-                If LookType >= 3 Then ReportPrinter.Invoke(M2(ColNames(0)), 0, M2(ColNames(1)), 0, M2(ColNames(2)), 0, M2(ColNames(3)), 0, M2(ColNames(4)), 0, Result)
+                If LookType >= 3 Then ReportPrinter.WriteRow(M2(ColNames(0)), 0, M2(ColNames(1)), 0, M2(ColNames(2)), 0, M2(ColNames(3)), 0, M2(ColNames(4)), 0, Result)
 
-                If LookType >= 2 Then ReportPrinter.Invoke(M1(ColNames(0)), 0, M1(ColNames(1)), 0, M1(ColNames(2)), 0, M1(ColNames(3)), 0, M1(ColNames(4)), 0, Result)
+                If LookType >= 2 Then ReportPrinter.WriteRow(M1(ColNames(0)), 0, M1(ColNames(1)), 0, M1(ColNames(2)), 0, M1(ColNames(3)), 0, M1(ColNames(4)), 0, Result)
 
-                If LookType >= 1 Then ReportPrinter.Invoke(N(ColNames(0)), 0, N(ColNames(1)), 0, N(ColNames(2)), 0, N(ColNames(3)), 0, N(ColNames(4)), 0, Result)
+                If LookType >= 1 Then ReportPrinter.WriteRow(N(ColNames(0)), 0, N(ColNames(1)), 0, N(ColNames(2)), 0, N(ColNames(3)), 0, N(ColNames(4)), 0, Result)
 
             Case 6
 
-                If LookType >= 5 Then ReportPrinter.Invoke(Sig1(ColNames(0)), 0, Sig1(ColNames(1)), 0, Sig1(ColNames(2)), 0, Sig1(ColNames(3)), 0, Sig1(ColNames(4)), 0, Sig1(ColNames(5)), 0, Result)
+                If LookType >= 5 Then ReportPrinter.WriteRow(Sig1(ColNames(0)), 0, Sig1(ColNames(1)), 0, Sig1(ColNames(2)), 0, Sig1(ColNames(3)), 0, Sig1(ColNames(4)), 0, Sig1(ColNames(5)), 0, Result)
 
-                If LookType >= 4 Then ReportPrinter.Invoke(Diff(ColNames(0)), 0, Diff(ColNames(1)), 0, Diff(ColNames(2)), 0, Diff(ColNames(3)), 0, Diff(ColNames(4)), 0, Diff(ColNames(5)), 0, Result)
+                If LookType >= 4 Then ReportPrinter.WriteRow(Diff(ColNames(0)), 0, Diff(ColNames(1)), 0, Diff(ColNames(2)), 0, Diff(ColNames(3)), 0, Diff(ColNames(4)), 0, Diff(ColNames(5)), 0, Result)
 
-                If LookType >= 3 Then ReportPrinter.Invoke(M2(ColNames(0)), 0, M2(ColNames(1)), 0, M2(ColNames(2)), 0, M2(ColNames(3)), 0, M2(ColNames(4)), 0, M2(ColNames(5)), 0, Result)
+                If LookType >= 3 Then ReportPrinter.WriteRow(M2(ColNames(0)), 0, M2(ColNames(1)), 0, M2(ColNames(2)), 0, M2(ColNames(3)), 0, M2(ColNames(4)), 0, M2(ColNames(5)), 0, Result)
 
-                If LookType >= 2 Then ReportPrinter.Invoke(M1(ColNames(0)), 0, M1(ColNames(1)), 0, M1(ColNames(2)), 0, M1(ColNames(3)), 0, M1(ColNames(4)), 0, M1(ColNames(5)), 0, Result)
+                If LookType >= 2 Then ReportPrinter.WriteRow(M1(ColNames(0)), 0, M1(ColNames(1)), 0, M1(ColNames(2)), 0, M1(ColNames(3)), 0, M1(ColNames(4)), 0, M1(ColNames(5)), 0, Result)
 
-                If LookType >= 1 Then ReportPrinter.Invoke(N(ColNames(0)), 0, N(ColNames(1)), 0, N(ColNames(2)), 0, N(ColNames(3)), 0, N(ColNames(4)), 0, N(ColNames(5)), 0, Result)
+                If LookType >= 1 Then ReportPrinter.WriteRow(N(ColNames(0)), 0, N(ColNames(1)), 0, N(ColNames(2)), 0, N(ColNames(3)), 0, N(ColNames(4)), 0, N(ColNames(5)), 0, Result)
 
             Case 7
 
@@ -111,7 +111,7 @@ Partial Public NotInheritable Class TwoMeansGSa
                 Labels = New String() {StringTable.GetString(191256), StringTable.GetString(1236333), StringTable.GetString(1236338), StringTable.GetString(1331029), StringTable.GetString(1331040), StringTable.GetString(804633), StringTable.GetString(1324505), StringTable.GetString(1324510), StringTable.GetString(1324515), "", StringTable.GetString(50054), StringTable.GetString(50054), StringTable.GetString(50054)}
                 ReportPrinter.WriteBlankLine(_report)
                 ' Nine headers are printed, Labels(0) to Labels(8), one per row cell.
-                Call ReportPrinter.Invoke(Labels(0), 0, Labels(1), 0, Labels(2), 0, Labels(3), 0, Labels(4), 0, Labels(5), 0, Labels(6), 0, Labels(7), 0, Labels(8), 0, _report)
+                Call ReportPrinter.WriteRow(Labels(0), 0, Labels(1), 0, Labels(2), 0, Labels(3), 0, Labels(4), 0, Labels(5), 0, Labels(6), 0, Labels(7), 0, Labels(8), 0, _report)
                 ReportPrinter.ApplyFormatting(_report, 0, 0)
             End If
 
@@ -142,7 +142,7 @@ Partial Public NotInheritable Class TwoMeansGSa
 
             '*** Count number of results printed
             NumResults = NumResults + 1
-            Call ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, _rowValues(7), 0, _rowValues(8), 0, _rowValues(9), 0, _report)
+            Call ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, _rowValues(7), 0, _rowValues(8), 0, _rowValues(9), 0, _report)
             '*** Start new page?
             If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit Then NumResults = 0
         Next LookPtr

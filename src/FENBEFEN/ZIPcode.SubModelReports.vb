@@ -55,9 +55,9 @@ Partial Public NotInheritable Class ZIPcode
                 ReportPrinter.ApplyTabStops(ListRules, _heading)
 
                 'Print column headings
-                ReportPrinter.Invoke(StringTable.GetString(892831), 0, StringTable.GetString(951361), 0, StringTable.GetString(1072447), 0, StringTable.GetString(416322) & ZReg.CcStr & StringTable.GetString(29085), 0, StringTable.GetString(416393) & ZReg.CcStr & StringTable.GetString(29085), 0, _heading)
-                ReportPrinter.Invoke(StringTable.GetString(892831), 0, StringTable.GetString(821983), 0, StringTable.GetString(951446), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, _heading)
-                ReportPrinter.Invoke(StringTable.GetString(796405), 0, StringTable.GetString(951488), 0, StringTable.GetString(951543), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, _heading)
+                ReportPrinter.WriteRow(StringTable.GetString(892831), 0, StringTable.GetString(951361), 0, StringTable.GetString(1072447), 0, StringTable.GetString(416322) & ZReg.CcStr & StringTable.GetString(29085), 0, StringTable.GetString(416393) & ZReg.CcStr & StringTable.GetString(29085), 0, _heading)
+                ReportPrinter.WriteRow(StringTable.GetString(892831), 0, StringTable.GetString(821983), 0, StringTable.GetString(951446), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, _heading)
+                ReportPrinter.WriteRow(StringTable.GetString(796405), 0, StringTable.GetString(951488), 0, StringTable.GetString(951543), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, _heading)
 
                 ReportPrinter.ApplyFormatting(_heading, 0, 0)
             End If
@@ -123,9 +123,9 @@ Partial Public NotInheritable Class ZIPcode
                 ' next line with an empty first cell.
                 If Len(_rowValues(1)) > ZReg.SkipChars Then
                     ReportPrinter.WriteCells(_rowValues(1), 0, _heading)
-                    ReportPrinter.Invoke("", 0, _rowValues(2), PadWidth, _rowValues(3), PadWidth, _rowValues(4), PadWidth, _rowValues(5), PadWidth, _heading)
+                    ReportPrinter.WriteRow("", 0, _rowValues(2), PadWidth, _rowValues(3), PadWidth, _rowValues(4), PadWidth, _rowValues(5), PadWidth, _heading)
                 Else
-                    ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), PadWidth, _rowValues(3), PadWidth, _rowValues(4), PadWidth, _rowValues(5), PadWidth, _heading)
+                    ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), PadWidth, _rowValues(3), PadWidth, _rowValues(4), PadWidth, _rowValues(5), PadWidth, _heading)
                 End If
             End If
 

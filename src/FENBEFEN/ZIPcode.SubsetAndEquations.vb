@@ -32,8 +32,8 @@ Partial Public NotInheritable Class ZIPcode
 				ReportPrinter.WriteSectionTitle(StringTable.GetString(867281), 0, _heading)
 				ReportPrinter.WriteBlankLine(_heading)
 				ReportPrinter.ApplyTabStops(_rulers(8), _heading)
-				ReportPrinter.Invoke(StringTable.GetString(840588), 0, StringTable.GetString(843027), 0, StringTable.GetString(1073079), 0, "", 0, "", 0, _heading)
-				ReportPrinter.Invoke(StringTable.GetString(951249), 0, StringTable.GetString(843034), 0, StringTable.GetString(650404), 0, StringTable.GetString(950567), 0, StringTable.GetString(1073094), 0, _heading)
+				ReportPrinter.WriteRow(StringTable.GetString(840588), 0, StringTable.GetString(843027), 0, StringTable.GetString(1073079), 0, "", 0, "", 0, _heading)
+				ReportPrinter.WriteRow(StringTable.GetString(951249), 0, StringTable.GetString(843034), 0, StringTable.GetString(650404), 0, StringTable.GetString(950567), 0, StringTable.GetString(1073094), 0, _heading)
 				ReportPrinter.ApplyFormatting(_heading, 0, 0)
 			End If
 			_linesOnPage = _linesOnPage + 1
@@ -60,7 +60,7 @@ Partial Public NotInheritable Class ZIPcode
 				_rowValues(4) = ValueFormatter.FormatValue(LogLikeInc0, _formatStrings(10))
 				_rowValues(5) = ValueFormatter.FormatValue(LogLikeInc, _formatStrings(11))
 			End If
-			ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), PadWidth, _rowValues(3), PadWidth, _rowValues(4), PadWidth, _rowValues(5), PadWidth, _heading)
+			ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), PadWidth, _rowValues(3), PadWidth, _rowValues(4), PadWidth, _rowValues(5), PadWidth, _heading)
 			' Resetting the counter makes the next row reprint the title block and column
 			' headings.
 			If (_linesOnPage = ReportSettings.PageLayout.PageLimit) Then _linesOnPage = 0

@@ -60,7 +60,7 @@ Partial NotInheritable Class ZIPcode
          St = ""
          ' The trailing cell gets text only when FPos is positive; otherwise it is empty.
          If d.Mdl(0).FPos > 0 Then St = StringTable.GetString(1342234)
-         ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), PadWidth, _rowValues(3), PadWidth, _rowValues(4), PadWidth, St, 0, _heading)
+         ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), PadWidth, _rowValues(3), PadWidth, _rowValues(4), PadWidth, St, 0, _heading)
       End If
 
       If d.Mdl(0).NumTVars > 0 Then

@@ -64,10 +64,10 @@ Partial Public NotInheritable Class TwoMeansGSa
                 Call ReportPrinter.ApplyFormatting(_report, 1, 1)
                 Call ReportPrinter.WriteBlankLine(_report)
                 'Column subheadings
-                Call ReportPrinter.Invoke(StringTable.GetString(893770), 0, StringTable.GetString(1320890), 0, StringTable.GetString(1320890), 0, StringTable.GetString(1320890), 0, StringTable.GetString(1320909), 0, StringTable.GetString(1320909), 0, StringTable.GetString(1320909), 0, StringTable.GetString(1320928), 0, StringTable.GetString(1320947), 0, _report)
-                Call ReportPrinter.Invoke(StringTable.GetString(893770), 0, StringTable.GetString(1320966), 0, StringTable.GetString(1320985), 0, StringTable.GetString(1321004), 0, StringTable.GetString(1320966), 0, StringTable.GetString(1320985), 0, _
+                Call ReportPrinter.WriteRow(StringTable.GetString(893770), 0, StringTable.GetString(1320890), 0, StringTable.GetString(1320890), 0, StringTable.GetString(1320890), 0, StringTable.GetString(1320909), 0, StringTable.GetString(1320909), 0, StringTable.GetString(1320909), 0, StringTable.GetString(1320928), 0, StringTable.GetString(1320947), 0, _report)
+                Call ReportPrinter.WriteRow(StringTable.GetString(893770), 0, StringTable.GetString(1320966), 0, StringTable.GetString(1320985), 0, StringTable.GetString(1321004), 0, StringTable.GetString(1320966), 0, StringTable.GetString(1320985), 0, _
                 StringTable.GetString(1321004), 0, StringTable.GetString(1321023), 0, StringTable.GetString(1321023), 0, _report)
-                Call ReportPrinter.Invoke(StringTable.GetString(339539), 0, StringTable.GetString(770339), 0, StringTable.GetString(770339), 0, StringTable.GetString(770339), 0, StringTable.GetString(770339), 0, StringTable.GetString(770339), 0, _
+                Call ReportPrinter.WriteRow(StringTable.GetString(339539), 0, StringTable.GetString(770339), 0, StringTable.GetString(770339), 0, StringTable.GetString(770339), 0, StringTable.GetString(770339), 0, StringTable.GetString(770339), 0, _
                   StringTable.GetString(770339), 0, StringTable.GetString(1321042), 0, StringTable.GetString(1321042), 0, _report)
                 Call ReportPrinter.ApplyFormatting(_report, 0, 0)
                 ' The title and header block counts as 7 lines toward PageLimit, so a page holds
@@ -117,7 +117,7 @@ Partial Public NotInheritable Class TwoMeansGSa
             End With
             LastStages = LastStages + 1
             ' RowColors(1) is never changed, so the stage number is always black.
-            Call ReportPrinter.InvokeColored(_rowValues(1), 0, RowColors(1), _rowValues(2), 0, RowColors(2), _rowValues(3), 0, RowColors(3), _rowValues(4), 0, RowColors(4), _rowValues(5), 0, RowColors(5), _rowValues(6), 0, RowColors(6), _rowValues(7), 0, RowColors(7), _rowValues(8), 0, RowColors(8), _rowValues(9), 0, RowColors(9), _report)
+            Call ReportPrinter.WriteColoredRow(_rowValues(1), 0, RowColors(1), _rowValues(2), 0, RowColors(2), _rowValues(3), 0, RowColors(3), _rowValues(4), 0, RowColors(4), _rowValues(5), 0, RowColors(5), _rowValues(6), 0, RowColors(6), _rowValues(7), 0, RowColors(7), _rowValues(8), 0, RowColors(8), _rowValues(9), 0, RowColors(9), _report)
             ' Resetting the counter makes the next pass reprint the title and headers, starting a
             ' new page section. The reset is skipped after the last stage, so no header block is
             ' printed without rows under it.

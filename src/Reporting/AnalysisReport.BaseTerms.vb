@@ -65,9 +65,9 @@ Partial Friend NotInheritable Class AnalysisReport
             ' line under a blank name.
             If Len(_rowValues(1)) > Parameters2.MaxNameLength Then
                 ReportPrinter.WriteCells(_rowValues(1), 0, HeTestKind)
-                ReportPrinter.Invoke("", 0, _rowValues(2), 0, _rowValues(3), Alignment, _rowValues(4), Alignment, _rowValues(5), Alignment, _rowValues(6), Alignment, HeTestKind)
+                ReportPrinter.WriteRow("", 0, _rowValues(2), 0, _rowValues(3), Alignment, _rowValues(4), Alignment, _rowValues(5), Alignment, _rowValues(6), Alignment, HeTestKind)
             Else
-                ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), Alignment, _rowValues(3), Alignment, _rowValues(4), Alignment, _rowValues(5), Alignment, _rowValues(6), Alignment, HeTestKind)
+                ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), Alignment, _rowValues(3), Alignment, _rowValues(4), Alignment, _rowValues(5), Alignment, _rowValues(6), Alignment, HeTestKind)
             End If
             ' Resetting Lag rewrites the headings before the next row, but not when only the
             ' full-model row remains.
@@ -92,9 +92,9 @@ Partial Friend NotInheritable Class AnalysisReport
         ReportPrinter.WriteSectionTitle(StringTable.GetString(867673), 0, HeTestKind)
         ReportPrinter.WriteBlankLine(HeTestKind)
         ReportPrinter.ApplyFormatting(HeTestKind, 1, 1)
-        ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(1113277), 0, StringTable.GetString(959441), 0, StringTable.GetString(959441), 0, HeTestKind)
-        ReportPrinter.Invoke(StringTable.GetString(950907), 0, "", 0, StringTable.GetString(843027), 0, StringTable.GetString(1087155), 0, StringTable.GetString(953401), 0, StringTable.GetString(953401), 0, HeTestKind)
-        ReportPrinter.Invoke(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(843034), 0, StringTable.GetString(950907), 0, StringTable.GetString(1111404), 0, StringTable.GetString(1113288), 0, HeTestKind)
+        ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(1113277), 0, StringTable.GetString(959441), 0, StringTable.GetString(959441), 0, HeTestKind)
+        ReportPrinter.WriteRow(StringTable.GetString(950907), 0, "", 0, StringTable.GetString(843027), 0, StringTable.GetString(1087155), 0, StringTable.GetString(953401), 0, StringTable.GetString(953401), 0, HeTestKind)
+        ReportPrinter.WriteRow(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(843034), 0, StringTable.GetString(950907), 0, StringTable.GetString(1111404), 0, StringTable.GetString(1113288), 0, HeTestKind)
         ReportPrinter.ApplyFormatting(HeTestKind, 0, 0)
     End Sub
 

@@ -73,9 +73,9 @@ Partial Friend NotInheritable Class AnalysisReport
             ' next line with an empty label cell.
             If Len(_rowValues(1)) > Parameters2.MaxLabelLength Then
                 Call ReportPrinter.WriteCells(_rowValues(1), 0, HeTestKind)
-                Call ReportPrinter.Invoke("", 0, _rowValues(2), 0, _rowValues(3), Alignment, _rowValues(4), Alignment, _rowValues(5), Alignment, _rowValues(6), Alignment, HeTestKind)
+                Call ReportPrinter.WriteRow("", 0, _rowValues(2), 0, _rowValues(3), Alignment, _rowValues(4), Alignment, _rowValues(5), Alignment, _rowValues(6), Alignment, HeTestKind)
             Else
-                Call ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), Alignment, _rowValues(3), Alignment, _rowValues(4), Alignment, _rowValues(5), Alignment, _rowValues(6), Alignment, HeTestKind)
+                Call ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), Alignment, _rowValues(3), Alignment, _rowValues(4), Alignment, _rowValues(5), Alignment, _rowValues(6), Alignment, HeTestKind)
             End If
             ' The page break is taken only before the last term row. The last term, model and
             ' total rows then stay together even past PageLimit.
@@ -116,19 +116,19 @@ Partial Friend NotInheritable Class AnalysisReport
         ' column headings, and type 3 has five columns instead of six.
         Select Case Parameters2.ModelType
             Case 1
-                Call ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(201726), 0, StringTable.GetString(128886), 0, StringTable.GetString(960001), 0, "", 0, StringTable.GetString(1113344), 0, HeTestKind)
-                Call ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(821983), 0, StringTable.GetString(340974), 0, StringTable.GetString(797137), 0, StringTable.GetString(960001), 0, StringTable.GetString(824648), 0, HeTestKind)
-                Call ReportPrinter.Invoke(StringTable.GetString(352848), 0, StringTable.GetString(899406), 0, StringTable.GetString(899415), 0, StringTable.GetString(951528), 0, StringTable.GetString(817308), 0, StringTable.GetString(951543), 0, HeTestKind)
+                Call ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(201726), 0, StringTable.GetString(128886), 0, StringTable.GetString(960001), 0, "", 0, StringTable.GetString(1113344), 0, HeTestKind)
+                Call ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(821983), 0, StringTable.GetString(340974), 0, StringTable.GetString(797137), 0, StringTable.GetString(960001), 0, StringTable.GetString(824648), 0, HeTestKind)
+                Call ReportPrinter.WriteRow(StringTable.GetString(352848), 0, StringTable.GetString(899406), 0, StringTable.GetString(899415), 0, StringTable.GetString(951528), 0, StringTable.GetString(817308), 0, StringTable.GetString(951543), 0, HeTestKind)
 
             Case 2
-                Call ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(201726), 0, StringTable.GetString(128886), 0, StringTable.GetString(416322) + Parameters2.ConfidenceText + StringTable.GetString(29085), 0, StringTable.GetString(416393) + Parameters2.ConfidenceText + StringTable.GetString(29085), 0, StringTable.GetString(1113344), 0, HeTestKind)
-                Call ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(821983), 0, StringTable.GetString(340974), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, StringTable.GetString(824648), 0, HeTestKind)
-                Call ReportPrinter.Invoke(StringTable.GetString(352848), 0, StringTable.GetString(899406), 0, StringTable.GetString(899415), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, StringTable.GetString(951543), 0, HeTestKind)
+                Call ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(201726), 0, StringTable.GetString(128886), 0, StringTable.GetString(416322) + Parameters2.ConfidenceText + StringTable.GetString(29085), 0, StringTable.GetString(416393) + Parameters2.ConfidenceText + StringTable.GetString(29085), 0, StringTable.GetString(1113344), 0, HeTestKind)
+                Call ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(821983), 0, StringTable.GetString(340974), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, StringTable.GetString(824648), 0, HeTestKind)
+                Call ReportPrinter.WriteRow(StringTable.GetString(352848), 0, StringTable.GetString(899406), 0, StringTable.GetString(899415), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, StringTable.GetString(951543), 0, HeTestKind)
 
             Case 3
-                Call ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(201726), 0, StringTable.GetString(1113344), 0, StringTable.GetString(416322) + Parameters2.ConfidenceText + StringTable.GetString(29085), 0, StringTable.GetString(416393) + Parameters2.ConfidenceText + StringTable.GetString(29085), 0, HeTestKind)
-                Call ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(821983), 0, StringTable.GetString(824648), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, HeTestKind)
-                Call ReportPrinter.Invoke(StringTable.GetString(352848), 0, StringTable.GetString(899406), 0, StringTable.GetString(951543), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, HeTestKind)
+                Call ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(201726), 0, StringTable.GetString(1113344), 0, StringTable.GetString(416322) + Parameters2.ConfidenceText + StringTable.GetString(29085), 0, StringTable.GetString(416393) + Parameters2.ConfidenceText + StringTable.GetString(29085), 0, HeTestKind)
+                Call ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(821983), 0, StringTable.GetString(824648), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, HeTestKind)
+                Call ReportPrinter.WriteRow(StringTable.GetString(352848), 0, StringTable.GetString(899406), 0, StringTable.GetString(951543), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, HeTestKind)
 
         End Select
         ' This resets the 1, 1 formatting applied before the heading lines.

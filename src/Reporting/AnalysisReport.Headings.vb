@@ -64,9 +64,9 @@ Partial Friend NotInheritable Class AnalysisReport
                 End If
                 ' Each call passes six cell and flag pairs laid out on the ruler just applied. The
                 ' group columns are the fifth and sixth cells.
-                ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(844446), 0, Entries(1), 0, Entries(2), 0, HeTestKind)
-                ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(844446), 0, Parameters2.ReportData.VLab(Parameters2.TargetVarIndex), 0, Entries(3), 0, Entries(3), 0, HeTestKind)
-                ReportPrinter.Invoke(StringTable.GetString(553675), 0, Parameters2.ReportData.VLab(Parameters2.TargetVarIndex), 0, Parameters2.ReportData.VLab(Parameters2.TargetVarIndex), 0, StringTable.GetString(351974), 0, Entries(4), 0, Entries(4), 0, HeTestKind)
+                ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(844446), 0, Entries(1), 0, Entries(2), 0, HeTestKind)
+                ReportPrinter.WriteRow("", 0, StringTable.GetString(804620), 0, StringTable.GetString(844446), 0, Parameters2.ReportData.VLab(Parameters2.TargetVarIndex), 0, Entries(3), 0, Entries(3), 0, HeTestKind)
+                ReportPrinter.WriteRow(StringTable.GetString(553675), 0, Parameters2.ReportData.VLab(Parameters2.TargetVarIndex), 0, Parameters2.ReportData.VLab(Parameters2.TargetVarIndex), 0, StringTable.GetString(351974), 0, Entries(4), 0, Entries(4), 0, HeTestKind)
                 ' Formatting is set back to 0, 0 only after the rows are written, which undoes the
                 ' 1, 1 applied for the title.
                 ReportPrinter.ApplyFormatting(HeTestKind, 0, 0)

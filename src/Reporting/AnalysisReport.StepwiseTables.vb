@@ -25,8 +25,8 @@ Partial Friend NotInheritable Class AnalysisReport
 				ReportPrinter.ApplyFormatting(HeTestKind, 1, 1)
 				ReportPrinter.ApplyTabStops(_rulers(12), HeTestKind)
 				'       Print headers for summary table.
-				ReportPrinter.Invoke(StringTable.GetString(808514), 0, StringTable.GetString(808514), 0, StringTable.GetString(843027), 0, StringTable.GetString(650404), 0, StringTable.GetString(650404), 0, HeTestKind)
-				ReportPrinter.Invoke(StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, StringTable.GetString(843034), 0, StringTable.GetString(340963), 0, StringTable.GetString(247822), 0, HeTestKind)
+				ReportPrinter.WriteRow(StringTable.GetString(808514), 0, StringTable.GetString(808514), 0, StringTable.GetString(843027), 0, StringTable.GetString(650404), 0, StringTable.GetString(650404), 0, HeTestKind)
+				ReportPrinter.WriteRow(StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, StringTable.GetString(843034), 0, StringTable.GetString(340963), 0, StringTable.GetString(247822), 0, HeTestKind)
 				ReportPrinter.ApplyFormatting(HeTestKind, 0, 0)
 			End If
 			Lag = Lag + 1
@@ -53,7 +53,7 @@ Partial Friend NotInheritable Class AnalysisReport
 				PreviousLogLike = Lambda
 				_rowValues(4) = ValueFormatter.FormatValue(Lambda, SubtitleText)
 				_rowValues(5) = ValueFormatter.FormatValue(LogLikeChange, SubtitleText)
-				ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), Alignment, _rowValues(4), Alignment, _rowValues(5), Alignment, HeTestKind)
+				ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), Alignment, _rowValues(4), Alignment, _rowValues(5), Alignment, HeTestKind)
 			End If
 			' The page resets once PageLimit rows are written, and the table always ends with
 			' a blank line.
@@ -130,10 +130,10 @@ Partial Friend NotInheritable Class AnalysisReport
 		ReportPrinter.WriteSectionTitle(StringTable.GetString(654051), 0, HeTestKind)
 		ReportPrinter.WriteBlankLine(HeTestKind)
 		ReportPrinter.ApplyFormatting(HeTestKind, 1, 1)
-		ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(959378), 0, "", 0, "", 0, HeTestKind)
-		ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(959395), 0, "", 0, "", 0, HeTestKind)
-		ReportPrinter.Invoke(StringTable.GetString(799489), 0, "", 0, "", 0, StringTable.GetString(950567), 0, "", 0, "", 0, HeTestKind)
-		ReportPrinter.Invoke(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(950567), 0, StringTable.GetString(960394), 0, StringTable.GetString(817308), 0, "", 0, HeTestKind)
+		ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(959378), 0, "", 0, "", 0, HeTestKind)
+		ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(959395), 0, "", 0, "", 0, HeTestKind)
+		ReportPrinter.WriteRow(StringTable.GetString(799489), 0, "", 0, "", 0, StringTable.GetString(950567), 0, "", 0, "", 0, HeTestKind)
+		ReportPrinter.WriteRow(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(950567), 0, StringTable.GetString(960394), 0, StringTable.GetString(817308), 0, "", 0, HeTestKind)
 		ReportPrinter.ApplyFormatting(HeTestKind, 0, 0)
 
 	End Sub

@@ -132,10 +132,10 @@ Partial Friend NotInheritable Class AnalysisState
                     ReportPrinter.WriteBlankLine(Heterogeneity)
                     ReportPrinter.ApplyFormatting(Heterogeneity, 1, 1)
                     ReportPrinter.ApplyTabStops(_rulers(8), Heterogeneity)
-                    ReportPrinter.Invoke(StringTable.GetString(840588), 0, StringTable.GetString(840588), 0, StringTable.GetString(843027), 0,
+                    ReportPrinter.WriteRow(StringTable.GetString(840588), 0, StringTable.GetString(840588), 0, StringTable.GetString(843027), 0,
            StringTable.GetString(650404), 0, StringTable.GetString(650404), 0, Heterogeneity)
 
-                    ReportPrinter.Invoke(StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, StringTable.GetString(843034), 0,
+                    ReportPrinter.WriteRow(StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, StringTable.GetString(843034), 0,
            StringTable.GetString(340963), 0, StringTable.GetString(247822), 0, Heterogeneity)
 
                     ReportPrinter.ApplyFormatting(Heterogeneity, 0, 0)
@@ -168,7 +168,7 @@ Partial Friend NotInheritable Class AnalysisState
                 _rowValues(5) = ValueFormatter.FormatValue(Fraction - UpperLimit, _labels(13))
                 ' This must follow the change column, or every change would show zero.
                 UpperLimit = Fraction
-                ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), IterationLimit, _rowValues(3), IterationLimit, _rowValues(4), IterationLimit, _rowValues(5), IterationLimit, Heterogeneity)
+                ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), IterationLimit, _rowValues(3), IterationLimit, _rowValues(4), IterationLimit, _rowValues(5), IterationLimit, Heterogeneity)
 
                 If Iterations = ReportSettings.PageLayout.PageLimit Or I = _model.NumSteps Then Iterations = 0
             End If

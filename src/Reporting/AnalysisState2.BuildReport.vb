@@ -100,7 +100,7 @@ Partial Friend NotInheritable Class AnalysisState2
         ' Formatting is set to 1 for the header block and back to 0 after the column titles.
         Call ReportPrinter.ApplyFormatting(_sheet, 1, 1)
         ReportPrinter.WriteSection(StringTable.GetString(1305755), StringTable.GetString(1305755), 0, _sheet)
-        ReportPrinter.Invoke(HeaderText2, 0, "", 0, "", 0, "", 0, StringTable.GetString(1305812) + GridStepText + StringTable.GetString(1305883), 0, _sheet)
+        ReportPrinter.WriteRow(HeaderText2, 0, "", 0, "", 0, "", 0, StringTable.GetString(1305812) + GridStepText + StringTable.GetString(1305883), 0, _sheet)
 
 
         ReportPrinter.WriteRow(FooterText, 0, StringTable.GetString(623777), 0, _

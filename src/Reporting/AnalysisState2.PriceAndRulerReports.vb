@@ -56,7 +56,7 @@ Partial Friend NotInheritable Class AnalysisState2
                 _rowsWritten += 1
             End If
             If _showDetails Then
-                Call ReportPrinter.Invoke(_rowValues(1), 0, _
+                Call ReportPrinter.WriteRow(_rowValues(1), 0, _
                                 _rowValues(2), _decimalPlaces, _
                                 _rowValues(3), _decimalPlaces, _
                                 _rowValues(4), _decimalPlaces, _
@@ -65,7 +65,7 @@ Partial Friend NotInheritable Class AnalysisState2
                                 _sheet)
             Else
                 If (_itemIndex = 0) Then
-                    Call ReportPrinter.Invoke(_rowValues(1), 0, _
+                    Call ReportPrinter.WriteRow(_rowValues(1), 0, _
                                     _rowValues(2), _decimalPlaces, _
                                     _rowValues(3), _decimalPlaces, _
                                     _rowValues(4), _decimalPlaces, _
@@ -119,7 +119,7 @@ Partial Friend NotInheritable Class AnalysisState2
         Call ReportPrinter.ApplyTabStops(_rulers(7), _sheet)
 
         ' Only the seventh tab position gets a caption on this line.
-        Call ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, "", 0, "", 0, StringTable.GetString(824648), 0, "", 0, "", 0, _sheet)
+        Call ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, "", 0, "", 0, StringTable.GetString(824648), 0, "", 0, "", 0, _sheet)
         Call ReportPrinter.WriteRow(HeaderText2, 0, _
                         "", 0, _
                         StringTable.GetString(824648), 0, _

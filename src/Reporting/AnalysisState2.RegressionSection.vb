@@ -115,10 +115,10 @@ Partial Friend NotInheritable Class AnalysisState2
         ReportPrinter.ApplyTabStops(_rulers(7), _sheet)
         ' The five cells of each call form the heading rows. HeaderText2 and FooterText begin the
         ' last two, and NoteText sits between two fixed strings in the final cell.
-        ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(956296), 0, StringTable.GetString(800326), 0, _sheet)
-        ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(805532), 0, StringTable.GetString(83496), 0, _sheet)
-        ReportPrinter.Invoke(HeaderText2, 0, "", 0, StringTable.GetString(956296), 0, StringTable.GetString(348075), 0, StringTable.GetString(1303296), 0, _sheet)
-        ReportPrinter.Invoke(FooterText, 0, StringTable.GetString(623777), 0, StringTable.GetString(201047), 0, StringTable.GetString(817308), 0, StringTable.GetString(1119113) + NoteText + StringTable.GetString(36888), 0, _sheet)
+        ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(956296), 0, StringTable.GetString(800326), 0, _sheet)
+        ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(805532), 0, StringTable.GetString(83496), 0, _sheet)
+        ReportPrinter.WriteRow(HeaderText2, 0, "", 0, StringTable.GetString(956296), 0, StringTable.GetString(348075), 0, StringTable.GetString(1303296), 0, _sheet)
+        ReportPrinter.WriteRow(FooterText, 0, StringTable.GetString(623777), 0, StringTable.GetString(201047), 0, StringTable.GetString(817308), 0, StringTable.GetString(1119113) + NoteText + StringTable.GetString(36888), 0, _sheet)
         ' This resets formatting so the table rows after the headings print plain.
         ReportPrinter.ApplyFormatting(_sheet, 0, 0)
     End Sub

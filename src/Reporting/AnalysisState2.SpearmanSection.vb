@@ -49,9 +49,9 @@ Partial Friend NotInheritable Class AnalysisState2
                 _rowsWritten += 1
             End If
             If _showDetails Then
-                ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), _decimalPlaces, _rowValues(3), _decimalPlaces, _rowValues(4), _decimalPlaces, _rowValues(5), 0, _sheet)
+                ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _decimalPlaces, _rowValues(3), _decimalPlaces, _rowValues(4), _decimalPlaces, _rowValues(5), 0, _sheet)
             ElseIf _itemIndex = 0 Then
-                ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), _decimalPlaces, _rowValues(3), _decimalPlaces, _rowValues(4), _decimalPlaces, _rowValues(5), 0, _sheet)
+                ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _decimalPlaces, _rowValues(3), _decimalPlaces, _rowValues(4), _decimalPlaces, _rowValues(5), 0, _sheet)
             End If
             ' The counter advances only on passes that print a row, not when _showDetails is off
             ' and _itemIndex is not 0.

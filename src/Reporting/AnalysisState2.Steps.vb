@@ -112,11 +112,11 @@ Partial Friend NotInheritable Class AnalysisState2
                 ReportPrinter.ApplyTabStops(_rulers(8), _sheet)
                 ReportPrinter.ApplyFormatting(_sheet, 1, 1)
                 ReportPrinter.WriteSection(StringTable.GetString(824648), StringTable.GetString(824648), 0, _sheet)
-                ReportPrinter.Invoke(StringTable.GetString(1299068), 0, If(_showDetails, ColumnWriter.FormatFactor(Factors2(1), Cell, 0), ""), 0, StringTable.GetString(200995), 0, StringTable.GetString(750500), 0, StringTable.GetString(824648), 0, _sheet)
+                ReportPrinter.WriteRow(StringTable.GetString(1299068), 0, If(_showDetails, ColumnWriter.FormatFactor(Factors2(1), Cell, 0), ""), 0, StringTable.GetString(200995), 0, StringTable.GetString(750500), 0, StringTable.GetString(824648), 0, _sheet)
                 ReportPrinter.ApplyFormatting(_sheet, 0, 0)
                 _sectionState = 1
             End If
-            ReportPrinter.Invoke(ValueFormatter.FormatValue(SelectedRows(Rounding), ReportSettings.NumberFormats(0)), 2,
+            ReportPrinter.WriteRow(ValueFormatter.FormatValue(SelectedRows(Rounding), ReportSettings.NumberFormats(0)), 2,
                                  If(_showDetails, GroupLabels(LevelCodes(Rounding)), ""), 2,
                                  If(prices, ValueFormatter.FormatValue(XValues(Rounding), AppraisalFormat.Price_App), ""), _decimalPlaces,
                                  If(prices, ValueFormatter.FormatValue(ZValues(Rounding), AppraisalFormat.Price_App), ""), _decimalPlaces,

@@ -24,7 +24,7 @@ Namespace Reporting
             ReportPrinter.ApplyFormatting(_sheet, 1, 1)
             ReportPrinter.WriteSection(StringTable.GetString(1299492) & ColumnWriter.FormatFactor(Factors2(1), Cell, 0), StringTable.GetString(1299492) & ColumnWriter.FormatFactor(Factors2(1), Cell, 0), 0, _sheet)
             ReportPrinter.ApplyFormatting(_sheet, 1, 1)
-            ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(922868), 0, "", 0, _sheet)
+            ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(922868), 0, "", 0, _sheet)
             ReportPrinter.WriteCells(StringTable.GetString(892919), 0, StringTable.GetString(804804), 0, StringTable.GetString(817308), 0, StringTable.GetString(1119113) & SubtitleText & StringTable.GetString(36888), 0, _sheet)
             ReportPrinter.ApplyFormatting(_sheet, 0, 0)
         End Sub

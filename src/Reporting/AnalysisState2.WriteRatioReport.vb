@@ -142,8 +142,8 @@ Partial Friend NotInheritable Class AnalysisState2
         ReportPrinter.ApplyFormatting(_sheet, 1, 1)
         ReportPrinter.WriteSection(StringTable.GetString(1302745), StringTable.GetString(1302848), 0, _sheet)
         ReportPrinter.WriteBlankLine(_sheet)
-        ReportPrinter.Invoke(HeaderText2, 0, "", 0, StringTable.GetString(200995), 0, StringTable.GetString(750500), 0, StringTable.GetString(200995), 0, StringTable.GetString(750500), 0, _sheet)
-        ReportPrinter.Invoke(FooterText, 0, StringTable.GetString(623777), 0, StringTable.GetString(204463), 0, StringTable.GetString(204463), 0, StringTable.GetString(11433), 0, StringTable.GetString(11433), 0, _sheet)
+        ReportPrinter.WriteRow(HeaderText2, 0, "", 0, StringTable.GetString(200995), 0, StringTable.GetString(750500), 0, StringTable.GetString(200995), 0, StringTable.GetString(750500), 0, _sheet)
+        ReportPrinter.WriteRow(FooterText, 0, StringTable.GetString(623777), 0, StringTable.GetString(204463), 0, StringTable.GetString(204463), 0, StringTable.GetString(11433), 0, StringTable.GetString(11433), 0, _sheet)
         ReportPrinter.ApplyFormatting(_sheet, 0, 0)
     End Sub
 End Class

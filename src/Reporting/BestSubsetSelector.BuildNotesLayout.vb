@@ -89,11 +89,11 @@ Partial Class BestSubsetSelector
 
                 ' These rows have six columns, matching Rulers(5). RawOutputs(3) and RawOutputs(4)
                 ' are each written twice, so the last two columns share one heading per row.
-                ReportPrinter.Invoke("", 0, "", 0, "", 0, ResourceStrings.GetText(844446), 0, RawOutputs(1), 0, RawOutputs(2), 0, Report)
+                ReportPrinter.WriteRow("", 0, "", 0, "", 0, ResourceStrings.GetText(844446), 0, RawOutputs(1), 0, RawOutputs(2), 0, Report)
 
-                ReportPrinter.Invoke("", 0, ResourceStrings.GetText(804620), 0, ResourceStrings.GetText(844446), 0, Data.ReportData.VLab(Data.NAllVD1), 0, RawOutputs(3), 0, RawOutputs(3), 0, Report)
+                ReportPrinter.WriteRow("", 0, ResourceStrings.GetText(804620), 0, ResourceStrings.GetText(844446), 0, Data.ReportData.VLab(Data.NAllVD1), 0, RawOutputs(3), 0, RawOutputs(3), 0, Report)
 
-                ReportPrinter.Invoke(ResourceStrings.GetText(553675), 0, Data.ReportData.VLab(Data.NAllVD1), 0, Data.ReportData.VLab(Data.NAllVD1), 0, ResourceStrings.GetText(351974), 0, RawOutputs(4), 0, RawOutputs(4), 0, Report)
+                ReportPrinter.WriteRow(ResourceStrings.GetText(553675), 0, Data.ReportData.VLab(Data.NAllVD1), 0, Data.ReportData.VLab(Data.NAllVD1), 0, ResourceStrings.GetText(351974), 0, RawOutputs(4), 0, RawOutputs(4), 0, Report)
 
                 ReportPrinter.ApplyFormatting(Report, 0, 0)
 

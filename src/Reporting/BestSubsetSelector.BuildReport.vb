@@ -34,22 +34,22 @@ Partial Friend NotInheritable Class BestSubsetSelector
         ' not six, and moves one heading from last to third.
         Select Case Data.ModelType
             Case 1
-                ReportPrinter.Invoke("", 0, StringTable.GetString(201726), 0, "", 0, StringTable.GetString(960001), 0, StringTable.GetString(960001), 0, StringTable.GetString(1113344), 0, Report)
-                ReportPrinter.Invoke("", 0, StringTable.GetString(821983), 0, StringTable.GetString(128886), 0, StringTable.GetString(797137), 0, StringTable.GetString(799954), 0, StringTable.GetString(824648), 0, Report)
+                ReportPrinter.WriteRow("", 0, StringTable.GetString(201726), 0, "", 0, StringTable.GetString(960001), 0, StringTable.GetString(960001), 0, StringTable.GetString(1113344), 0, Report)
+                ReportPrinter.WriteRow("", 0, StringTable.GetString(821983), 0, StringTable.GetString(128886), 0, StringTable.GetString(797137), 0, StringTable.GetString(799954), 0, StringTable.GetString(824648), 0, Report)
                 ' Only the last heading row is written with formatting (1, 1). The two rows above
                 ' use (1, 0).
                 ReportPrinter.ApplyFormatting(Report, 1, 1)
-                ReportPrinter.Invoke(StringTable.GetString(796405), 0, StringTable.GetString(1150872), 0, StringTable.GetString(340974), 0, StringTable.GetString(1150895), 0, StringTable.GetString(799963), 0, StringTable.GetString(960031), 0, Report)
+                ReportPrinter.WriteRow(StringTable.GetString(796405), 0, StringTable.GetString(1150872), 0, StringTable.GetString(340974), 0, StringTable.GetString(1150895), 0, StringTable.GetString(799963), 0, StringTable.GetString(960031), 0, Report)
             Case 2
-                ReportPrinter.Invoke("", 0, StringTable.GetString(201726), 0, "", 0, StringTable.GetString(416322) & Data.ConfidenceText & StringTable.GetString(29085), 0, StringTable.GetString(416393) & Data.ConfidenceText & StringTable.GetString(29085), 0, StringTable.GetString(1113344), 0, Report)
-                ReportPrinter.Invoke("", 0, StringTable.GetString(821983), 0, StringTable.GetString(128886), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, StringTable.GetString(824648), 0, Report)
+                ReportPrinter.WriteRow("", 0, StringTable.GetString(201726), 0, "", 0, StringTable.GetString(416322) & Data.ConfidenceText & StringTable.GetString(29085), 0, StringTable.GetString(416393) & Data.ConfidenceText & StringTable.GetString(29085), 0, StringTable.GetString(1113344), 0, Report)
+                ReportPrinter.WriteRow("", 0, StringTable.GetString(821983), 0, StringTable.GetString(128886), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, StringTable.GetString(824648), 0, Report)
                 ReportPrinter.ApplyFormatting(Report, 1, 1)
-                ReportPrinter.Invoke(StringTable.GetString(796405), 0, StringTable.GetString(1150872), 0, StringTable.GetString(340974), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, StringTable.GetString(960031), 0, Report)
+                ReportPrinter.WriteRow(StringTable.GetString(796405), 0, StringTable.GetString(1150872), 0, StringTable.GetString(340974), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, StringTable.GetString(960031), 0, Report)
             Case 3
-                ReportPrinter.Invoke("", 0, StringTable.GetString(201726), 0, StringTable.GetString(1113344), 0, StringTable.GetString(416322) & Data.ConfidenceText & StringTable.GetString(29085), 0, StringTable.GetString(416393) & Data.ConfidenceText & StringTable.GetString(29085), 0, Report)
-                ReportPrinter.Invoke("", 0, StringTable.GetString(821983), 0, StringTable.GetString(824648), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, Report)
+                ReportPrinter.WriteRow("", 0, StringTable.GetString(201726), 0, StringTable.GetString(1113344), 0, StringTable.GetString(416322) & Data.ConfidenceText & StringTable.GetString(29085), 0, StringTable.GetString(416393) & Data.ConfidenceText & StringTable.GetString(29085), 0, Report)
+                ReportPrinter.WriteRow("", 0, StringTable.GetString(821983), 0, StringTable.GetString(824648), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, Report)
                 ReportPrinter.ApplyFormatting(Report, 1, 1)
-                ReportPrinter.Invoke(StringTable.GetString(796405), 0, StringTable.GetString(1150872), 0, StringTable.GetString(960031), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, Report)
+                ReportPrinter.WriteRow(StringTable.GetString(796405), 0, StringTable.GetString(1150872), 0, StringTable.GetString(960031), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, Report)
         End Select
         ' Formatting goes back to (0, 0) so output after the headings does not keep the heading
         ' style.

@@ -79,10 +79,10 @@ Partial Friend NotInheritable Class BestSubsetSelector
         ReportPrinter.ApplyFormatting(Report, 1, 1)
         ReportPrinter.WriteSectionTitle(StringTable.GetString(866320), 0, Report)
         ReportPrinter.ApplyFormatting(Report, 1, 1)
-        ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(959378), 0, "", 0, "", 0, Report)
-        ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(959395), 0, "", 0, "", 0, Report)
-        ReportPrinter.Invoke(StringTable.GetString(799489), 0, "", 0, "", 0, StringTable.GetString(950567), 0, StringTable.GetString(799954), 0, "", 0, Report)
-        ReportPrinter.Invoke(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(950567), 0, StringTable.GetString(959416), 0, StringTable.GetString(799963), 0, "", 0, Report)
+        ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(959378), 0, "", 0, "", 0, Report)
+        ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(959395), 0, "", 0, "", 0, Report)
+        ReportPrinter.WriteRow(StringTable.GetString(799489), 0, "", 0, "", 0, StringTable.GetString(950567), 0, StringTable.GetString(799954), 0, "", 0, Report)
+        ReportPrinter.WriteRow(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(950567), 0, StringTable.GetString(959416), 0, StringTable.GetString(799963), 0, "", 0, Report)
         ReportPrinter.ApplyFormatting(Report, 0, 0)
 
     End Sub
@@ -147,9 +147,9 @@ Partial Friend NotInheritable Class BestSubsetSelector
             ' next line with an empty first cell.
             If Len(RawValues(1)) > Data.MaxNameLength Then
                 ReportPrinter.WriteCells(RawValues(1), 0, Report)
-                ReportPrinter.Invoke("", 0, RawValues(2), 0, RawValues(3), DefaultIndex, RawValues(4), DefaultIndex, RawValues(5), DefaultIndex, RawValues(6), DefaultIndex, Report)
+                ReportPrinter.WriteRow("", 0, RawValues(2), 0, RawValues(3), DefaultIndex, RawValues(4), DefaultIndex, RawValues(5), DefaultIndex, RawValues(6), DefaultIndex, Report)
             Else
-                ReportPrinter.Invoke(RawValues(1), 0, RawValues(2), DefaultIndex, RawValues(3), DefaultIndex, RawValues(4), DefaultIndex, RawValues(5), DefaultIndex, RawValues(6), DefaultIndex, Report)
+                ReportPrinter.WriteRow(RawValues(1), 0, RawValues(2), DefaultIndex, RawValues(3), DefaultIndex, RawValues(4), DefaultIndex, RawValues(5), DefaultIndex, RawValues(6), DefaultIndex, Report)
             End If
             ' The counter is reset only before the last term, so a page that fills at the last
             ' term or the final model row never triggers a new header for the remaining row.

@@ -13,9 +13,9 @@ Namespace Reporting
             ReportPrinter.ApplyFormatting(Report, 1, 1)
             ReportPrinter.WriteSectionTitle(StringTable.GetString(866377), 0, Report)
             ReportPrinter.ApplyFormatting(Report, 1, 1)
-            ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(647241), 0, StringTable.GetString(959441), 0, StringTable.GetString(959441), 0, Report)
-            ReportPrinter.Invoke(StringTable.GetString(950907), 0, "", 0, StringTable.GetString(843027), 0, StringTable.GetString(959460), 0, StringTable.GetString(959395), 0, StringTable.GetString(1150656), 0, Report)
-            ReportPrinter.Invoke(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(843034), 0, StringTable.GetString(950907), 0, StringTable.GetString(647241), 0, StringTable.GetString(647241), 0, Report)
+            ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(647241), 0, StringTable.GetString(959441), 0, StringTable.GetString(959441), 0, Report)
+            ReportPrinter.WriteRow(StringTable.GetString(950907), 0, "", 0, StringTable.GetString(843027), 0, StringTable.GetString(959460), 0, StringTable.GetString(959395), 0, StringTable.GetString(1150656), 0, Report)
+            ReportPrinter.WriteRow(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(843034), 0, StringTable.GetString(950907), 0, StringTable.GetString(647241), 0, StringTable.GetString(647241), 0, Report)
             ReportPrinter.ApplyFormatting(Report, 0, 0)
         End Sub
 
@@ -80,9 +80,9 @@ Namespace Reporting
                 ' A long name takes its own line, and the values follow under an empty name cell.
                 If (Len(RawValues(1)) > Data.MaxTermNameLen) Then
                     ReportPrinter.WriteCells(RawValues(1), 0, Report)
-                    ReportPrinter.Invoke("", 0, RawValues(2), 0, RawValues(3), DefaultIndex, RawValues(4), DefaultIndex, RawValues(5), DefaultIndex, RawValues(6), DefaultIndex, Report)
+                    ReportPrinter.WriteRow("", 0, RawValues(2), 0, RawValues(3), DefaultIndex, RawValues(4), DefaultIndex, RawValues(5), DefaultIndex, RawValues(6), DefaultIndex, Report)
                 Else
-                    ReportPrinter.Invoke(RawValues(1), 0, RawValues(2), DefaultIndex, RawValues(3), DefaultIndex, RawValues(4), DefaultIndex, RawValues(5), DefaultIndex, RawValues(6), DefaultIndex, Report)
+                    ReportPrinter.WriteRow(RawValues(1), 0, RawValues(2), DefaultIndex, RawValues(3), DefaultIndex, RawValues(4), DefaultIndex, RawValues(5), DefaultIndex, RawValues(6), DefaultIndex, Report)
                 End If
                 ' The header repeats only while more term rows follow, so the last term and the
                 ' two summary rows never start a new header.

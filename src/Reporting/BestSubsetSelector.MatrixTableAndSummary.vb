@@ -141,8 +141,8 @@ Partial Friend NotInheritable Class BestSubsetSelector
                 ReportPrinter.ApplyFormatting(Report, 1, 1)
                 ReportPrinter.WriteSectionTitle(StringTable.GetString(865220), 0, Report)
                 ReportPrinter.ApplyTabStops(Rulers(12), Report)
-                ReportPrinter.Invoke(StringTable.GetString(808514), 0, StringTable.GetString(808514), 0, StringTable.GetString(843027), 0, StringTable.GetString(647241), 0, StringTable.GetString(647241), 0, Report)
-                ReportPrinter.Invoke(StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, StringTable.GetString(843034), 0, StringTable.GetString(340963), 0, StringTable.GetString(247822), 0, Report)
+                ReportPrinter.WriteRow(StringTable.GetString(808514), 0, StringTable.GetString(808514), 0, StringTable.GetString(843027), 0, StringTable.GetString(647241), 0, StringTable.GetString(647241), 0, Report)
+                ReportPrinter.WriteRow(StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, StringTable.GetString(843034), 0, StringTable.GetString(340963), 0, StringTable.GetString(247822), 0, Report)
                 ReportPrinter.ApplyFormatting(Report, 0, 0)
             End If
             ' Slot 0 is unused, and slots 1 to 5 match the five heading columns.
@@ -166,7 +166,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
                 PValue2 = ChiSquare
                 RawValues(4) = ValueFormatter.FormatValue(ChiSquare, NoteText)
                 RawValues(5) = ValueFormatter.FormatValue(StandardError, NoteText)
-                ReportPrinter.Invoke(RawValues(1), 0, RawValues(2), 0, RawValues(3), DefaultIndex, RawValues(4), DefaultIndex, RawValues(5), DefaultIndex, Report)
+                ReportPrinter.WriteRow(RawValues(1), 0, RawValues(2), 0, RawValues(3), DefaultIndex, RawValues(4), DefaultIndex, RawValues(5), DefaultIndex, Report)
             End If
             ' Ends the page when it fills or on the last solution. Resetting the count
             ' reprints the headings for the next row.

@@ -16,9 +16,9 @@ Friend NotInheritable Partial Class BestSubsetSelector
         ReportPrinter.AddSectionEntry(6, 6, SectionCount2, Sections)
 
         ReportPrinter.ApplyTabStops(Rulers(14), Report)
-        ReportPrinter.Invoke(Data.ReportData.Vars(Data.GroupVarIndex).VarName,
+        ReportPrinter.WriteRow(Data.ReportData.Vars(Data.GroupVarIndex).VarName,
                           0, "", 0, StringTable.GetString(1113992), 0, "", 0, StringTable.GetString(1114005), 0, StringTable.GetString(1114028), 0, Report)
-        ReportPrinter.Invoke(StringTable.GetString(236155), 0, StringTable.GetString(623777), 0, StringTable.GetString(143770), 0, StringTable.GetString(1110074), 0, StringTable.GetString(647241), 0, StringTable.GetString(1110110), 0, Report)
+        ReportPrinter.WriteRow(StringTable.GetString(236155), 0, StringTable.GetString(623777), 0, StringTable.GetString(143770), 0, StringTable.GetString(1110074), 0, StringTable.GetString(647241), 0, StringTable.GetString(1110110), 0, Report)
         ' Formatting is reset so the data rows print without the header style.
         ReportPrinter.ApplyFormatting(Report, 0, 0)
         ' ClassifiedSum is a class field, so it must be reset here or totals from an earlier call
@@ -42,7 +42,7 @@ Friend NotInheritable Partial Class BestSubsetSelector
             Else
                 Caption = ""
             End If
-            ReportPrinter.Invoke(Data.ReportData.Cat(0).C(CategoryIndex), 0, Data.Weights(CategoryIndex), 0, Data.Counts(CategoryIndex), 0, CategoryLabel, 0, FileSuffix, 0, Caption, 0, Report)
+            ReportPrinter.WriteRow(Data.ReportData.Cat(0).C(CategoryIndex), 0, Data.Weights(CategoryIndex), 0, Data.Counts(CategoryIndex), 0, CategoryLabel, 0, FileSuffix, 0, Caption, 0, Report)
         Next CategoryIndex
         ' Index 0 of Weights and Counts feeds the total row, while groups use indexes 1 to
         ' GroupCount.
@@ -51,7 +51,7 @@ Friend NotInheritable Partial Class BestSubsetSelector
         Else
             Caption = ""
         End If
-        ReportPrinter.Invoke(StringTable.GetString(553682), 0, Data.Weights(0), 0, Data.Counts(0), 0, "", 0, "", 0, Caption, 0, Report)
+        ReportPrinter.WriteRow(StringTable.GetString(553682), 0, Data.Weights(0), 0, Data.Counts(0), 0, "", 0, "", 0, Caption, 0, Report)
         ReportPrinter.WriteBlankLine(Report)
     End Sub
 

@@ -68,10 +68,10 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
 
             ' Four header rows of six cells form the column headings. The first three rows share
             ' the same first cell.
-            Call ReportPrinter.Invoke(StringTable.GetString(556896), 0, StringTable.GetString(894855), 0, StringTable.GetString(340985), 0, StringTable.GetString(893770), 0, StringTable.GetString(914096), 0, StringTable.GetString(914129), 0, _heMode)
-            Call ReportPrinter.Invoke(StringTable.GetString(556896), 0, StringTable.GetString(913405), 0, StringTable.GetString(842862), 0, StringTable.GetString(893770), 0, StringTable.GetString(914160), 0, StringTable.GetString(914193), 0, _heMode)
-            Call ReportPrinter.Invoke(StringTable.GetString(556896), 0, StringTable.GetString(914224), 0, StringTable.GetString(914239), 0, StringTable.GetString(893770), 0, StringTable.GetString(914262), 0, StringTable.GetString(914295), 0, _heMode)
-            Call ReportPrinter.Invoke(StringTable.GetString(800081), 0, StringTable.GetString(914326), 0, StringTable.GetString(914341), 0, StringTable.GetString(204463), 0, StringTable.GetString(914364), 0, StringTable.GetString(914397), 0, _heMode)
+            Call ReportPrinter.WriteRow(StringTable.GetString(556896), 0, StringTable.GetString(894855), 0, StringTable.GetString(340985), 0, StringTable.GetString(893770), 0, StringTable.GetString(914096), 0, StringTable.GetString(914129), 0, _heMode)
+            Call ReportPrinter.WriteRow(StringTable.GetString(556896), 0, StringTable.GetString(913405), 0, StringTable.GetString(842862), 0, StringTable.GetString(893770), 0, StringTable.GetString(914160), 0, StringTable.GetString(914193), 0, _heMode)
+            Call ReportPrinter.WriteRow(StringTable.GetString(556896), 0, StringTable.GetString(914224), 0, StringTable.GetString(914239), 0, StringTable.GetString(893770), 0, StringTable.GetString(914262), 0, StringTable.GetString(914295), 0, _heMode)
+            Call ReportPrinter.WriteRow(StringTable.GetString(800081), 0, StringTable.GetString(914326), 0, StringTable.GetString(914341), 0, StringTable.GetString(204463), 0, StringTable.GetString(914364), 0, StringTable.GetString(914397), 0, _heMode)
             Call ReportPrinter.ApplyFormatting(_heMode, 0, 0)
             'Put together the table for the lower level expressions for the variables
             ReDim _rawCells(8)
@@ -81,7 +81,7 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
             _rawCells(4) = ValueFormatter.FormatValue(_analysis.X.MeanOfMeans, _title)
             _rawCells(7) = ValueFormatter.FormatValue(_analysis.X.MSSR, _yAxisLabel)
             _rawCells(6) = ValueFormatter.FormatValue(_analysis.X.MSSIa, _yAxisLabel)
-            Call ReportPrinter.Invoke(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(6), 0, _rawCells(7), 0, _heMode)
+            Call ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(6), 0, _rawCells(7), 0, _heMode)
 
             'Put together the table for the lower level expressions for the variables
             ReDim _rawCells(8)
@@ -91,7 +91,7 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
             _rawCells(4) = ValueFormatter.FormatValue(_analysis.Y.MeanOfMeans, _title)
             _rawCells(7) = ValueFormatter.FormatValue(_analysis.Y.MSSR, _yAxisLabel)
             _rawCells(6) = ValueFormatter.FormatValue(_analysis.Y.MSSIa, _yAxisLabel)
-            Call ReportPrinter.Invoke(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(6), 0, _rawCells(7), 0, _heMode)
+            Call ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(6), 0, _rawCells(7), 0, _heMode)
 
             'Put together the table for the lower level expressions for the variables
             ReDim _rawCells(8)
@@ -104,7 +104,7 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
             _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.MSSIa, _yAxisLabel)
             ' The difference row has no MSSR value, so only five cells are passed and the last
             ' header column stays blank for this row.
-            Call ReportPrinter.Invoke(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(6), 0, _heMode)
+            Call ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(6), 0, _heMode)
             Call ReportPrinter.WriteBlankLine(_heMode)
             Call ReportPrinter.WriteCells(StringTable.GetString(914428) & ValueFormatter.FormatValue(_analysis.Corr, StringTable.GetString(892355)), 0, _heMode)
             Call ReportPrinter.WriteBlankLine(_heMode)
@@ -139,11 +139,11 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
 
                 CL_BC = _analysis.CLAlphaStr & StringTable.GetString(811582)
 
-                Call ReportPrinter.Invoke(StringTable.GetString(892831), 0, StringTable.GetString(913405), 0, StringTable.GetString(893770), 0, StringTable.GetString(914646), 0, CL_Alpha, 0, CL_BC, 0, _heMode)
+                Call ReportPrinter.WriteRow(StringTable.GetString(892831), 0, StringTable.GetString(913405), 0, StringTable.GetString(893770), 0, StringTable.GetString(914646), 0, CL_Alpha, 0, CL_BC, 0, _heMode)
                 Call ReportPrinter.ApplyFormatting(_heMode, 1, 1)
                 ' The last two header cells use the same string, so the lower and upper limit
                 ' columns show the same sub-heading.
-                Call ReportPrinter.Invoke(StringTable.GetString(796405), 0, StringTable.GetString(914224), 0, StringTable.GetString(340963), 0, StringTable.GetString(811639), 0, StringTable.GetString(797841), 0, StringTable.GetString(797841), 0, _heMode)
+                Call ReportPrinter.WriteRow(StringTable.GetString(796405), 0, StringTable.GetString(914224), 0, StringTable.GetString(340963), 0, StringTable.GetString(811639), 0, StringTable.GetString(797841), 0, StringTable.GetString(797841), 0, _heMode)
                 Call ReportPrinter.ApplyFormatting(_heMode, 0, 0)
                 'Put together the table for the lower level expressions for the variables
                 ReDim _rawCells(6)
@@ -153,7 +153,7 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
                 _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.BC.SD, _yAxisLabel)
                 _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.BC.LCL, _title)
                 _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.BC.UCL, _title)
-                Call ReportPrinter.Invoke(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
+                Call ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
                 Call ReportPrinter.WriteBlankLine(_heMode)
         End If
             ' This blank line is written even when neither the bias section nor an LoA table
@@ -186,8 +186,8 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
                 CL_BC = _analysis.CLAlphaStr & StringTable.GetString(811582)
                 Call ReportPrinter.ApplyFormatting(_heMode, 1, 1)
 
-                Call ReportPrinter.Invoke(StringTable.GetString(914782), 0, StringTable.GetString(913405), 0, StringTable.GetString(893770), 0, StringTable.GetString(914646), 0, CL_Alpha, 0, CL_BC, 0, _heMode)
-                Call ReportPrinter.Invoke(StringTable.GetString(914801), 0, StringTable.GetString(914224), 0, StringTable.GetString(340963), 0, StringTable.GetString(811639), 0, StringTable.GetString(913759), 0, StringTable.GetString(913759), 0, _heMode)
+                Call ReportPrinter.WriteRow(StringTable.GetString(914782), 0, StringTable.GetString(913405), 0, StringTable.GetString(893770), 0, StringTable.GetString(914646), 0, CL_Alpha, 0, CL_BC, 0, _heMode)
+                Call ReportPrinter.WriteRow(StringTable.GetString(914801), 0, StringTable.GetString(914224), 0, StringTable.GetString(340963), 0, StringTable.GetString(811639), 0, StringTable.GetString(913759), 0, StringTable.GetString(913759), 0, _heMode)
                 Call ReportPrinter.ApplyFormatting(_heMode, 0, 0)
                 'Put together the table for the lower level expressions for the variables
                 ReDim _rawCells(6)
@@ -199,7 +199,7 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
                 _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.SD, _yAxisLabel)
                 _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.B.L6, _title)
                 _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.B.U6, _title)
-                Call ReportPrinter.Invoke(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
+                Call ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
                 ReDim _rawCells(6)
                 _rawCells(1) = StringTable.GetString(84133)
                 _rawCells(2) = ValueFormatter.FormatValue(_analysis.D.Count, StringTable.GetString(5586))
@@ -207,7 +207,7 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
                 _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.SD, _yAxisLabel)
                 _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.B.L7, _title)
                 _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.B.U7, _title)
-                Call ReportPrinter.Invoke(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
+                Call ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
                 Call ReportPrinter.WriteBlankLine(_heMode)
                 Call ReportPrinter.WriteBlankLine(_heMode)
             End If
@@ -233,8 +233,8 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
                 Dim CL_Alpha, CL_BC As String
                 CL_Alpha = _analysis.CLAlphaStr & StringTable.GetString(811571)
                 CL_BC = _analysis.CLAlphaStr & StringTable.GetString(811582)
-                Call ReportPrinter.Invoke(StringTable.GetString(914782), 0, StringTable.GetString(913405), 0, StringTable.GetString(893770), 0, StringTable.GetString(914646), 0, CL_Alpha, 0, CL_BC, 0, _heMode)
-                Call ReportPrinter.Invoke(StringTable.GetString(914801), 0, StringTable.GetString(914224), 0, StringTable.GetString(340963), 0, StringTable.GetString(811639), 0, StringTable.GetString(913759), 0, StringTable.GetString(913759), 0, _heMode)
+                Call ReportPrinter.WriteRow(StringTable.GetString(914782), 0, StringTable.GetString(913405), 0, StringTable.GetString(893770), 0, StringTable.GetString(914646), 0, CL_Alpha, 0, CL_BC, 0, _heMode)
+                Call ReportPrinter.WriteRow(StringTable.GetString(914801), 0, StringTable.GetString(914224), 0, StringTable.GetString(340963), 0, StringTable.GetString(811639), 0, StringTable.GetString(913759), 0, StringTable.GetString(913759), 0, _heMode)
                 Call ReportPrinter.ApplyFormatting(_heMode, 0, 0)
                 'Put together the table for the lower level expressions for the variables
                 ReDim _rawCells(6)
@@ -246,7 +246,7 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
                 _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.SD, _yAxisLabel)
                 _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.LCL, _title)
                 _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.UCL, _title)
-                Call ReportPrinter.Invoke(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
+                Call ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
                 ReDim _rawCells(6)
                 _rawCells(1) = StringTable.GetString(84133)
                 _rawCells(2) = ValueFormatter.FormatValue(_analysis.NumSubjects, StringTable.GetString(5586))
@@ -254,7 +254,7 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
                 _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.SD, _yAxisLabel)
                 _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.LCL, _title)
                 _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.UCL, _title)
-                Call ReportPrinter.Invoke(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
+                Call ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
                 Call ReportPrinter.WriteBlankLine(_heMode)
                 Call ReportPrinter.WriteBlankLine(_heMode)
             End If

@@ -145,10 +145,10 @@ Namespace Reporting
                 Dim s2 As String = _analysis.CLAlphaStr & StringTable.GetString(811582)
                 ' The first header line is written with ApplyFormatting(1, 0) and the second with
                 ' (1, 1). The data rows switch back to (0, 0).
-                ReportPrinter.Invoke(StringTable.GetString(892831), 0, StringTable.GetString(913405), 0, StringTable.GetString(893770), 0, StringTable.GetString(914646), 0, s1, 0, s2, 0, _heMode)
+                ReportPrinter.WriteRow(StringTable.GetString(892831), 0, StringTable.GetString(913405), 0, StringTable.GetString(893770), 0, StringTable.GetString(914646), 0, s1, 0, s2, 0, _heMode)
 
                 ReportPrinter.ApplyFormatting(_heMode, 1, 1)
-                ReportPrinter.Invoke(StringTable.GetString(796405), 0, StringTable.GetString(914224), 0, StringTable.GetString(340963), 0, StringTable.GetString(811639), 0, StringTable.GetString(913759), 0, StringTable.GetString(913759), 0, _heMode)
+                ReportPrinter.WriteRow(StringTable.GetString(796405), 0, StringTable.GetString(914224), 0, StringTable.GetString(340963), 0, StringTable.GetString(811639), 0, StringTable.GetString(913759), 0, StringTable.GetString(913759), 0, _heMode)
 
                 ReportPrinter.ApplyFormatting(_heMode, 0, 0)
 
@@ -164,7 +164,7 @@ Namespace Reporting
                     _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.BC.SD, _yAxisLabel)
                     _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.BC.LCL, _title)
                     _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.BC.UCL, _title)
-                    ReportPrinter.Invoke(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
+                    ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
 
                     ReportPrinter.WriteBlankLine(_heMode)
                 End If
@@ -178,7 +178,7 @@ Namespace Reporting
                     _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.BCa.SD, _yAxisLabel)
                     _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.BCa.LCL, _title)
                     _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.BCa.UCL, _title)
-                    ReportPrinter.Invoke(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
+                    ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
 
                     ReportPrinter.WriteBlankLine(_heMode)
                 End If
@@ -217,10 +217,10 @@ Namespace Reporting
                 ReportPrinter.ApplyFormatting(_heMode, 1, 0)
                 Dim s2 As String = _analysis.CLAlphaStr & StringTable.GetString(811571)
                 Dim s3 As String = _analysis.CLAlphaStr & StringTable.GetString(811582)
-                ReportPrinter.Invoke(StringTable.GetString(892831), 0, StringTable.GetString(913405), 0, StringTable.GetString(893770), 0, StringTable.GetString(914646), 0, s2, 0, s3, 0, _heMode)
+                ReportPrinter.WriteRow(StringTable.GetString(892831), 0, StringTable.GetString(913405), 0, StringTable.GetString(893770), 0, StringTable.GetString(914646), 0, s2, 0, s3, 0, _heMode)
 
                 ReportPrinter.ApplyFormatting(_heMode, 1, 1)
-                ReportPrinter.Invoke(StringTable.GetString(796405), 0, StringTable.GetString(914224), 0, StringTable.GetString(340963), 0, StringTable.GetString(811639), 0, StringTable.GetString(913759), 0, StringTable.GetString(913759), 0, _heMode)
+                ReportPrinter.WriteRow(StringTable.GetString(796405), 0, StringTable.GetString(914224), 0, StringTable.GetString(340963), 0, StringTable.GetString(811639), 0, StringTable.GetString(913759), 0, StringTable.GetString(913759), 0, _heMode)
 
                 ReportPrinter.ApplyFormatting(_heMode, 0, 0)
                 ' Type 1 uses the unsuffixed B and LoA_ members, and type 0 below uses the Ba and
@@ -236,7 +236,7 @@ Namespace Reporting
                     _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.SD, _yAxisLabel)
                     _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.B.L6, _title)
                     _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.B.U6, _title)
-                    ReportPrinter.Invoke(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
+                    ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
 
                     ReDim _rawCells(6) 'Clear the row
                     _rawCells(1) = StringTable.GetString(913860)
@@ -245,7 +245,7 @@ Namespace Reporting
                     _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.SD, _yAxisLabel)
                     _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.B.L7, _title)
                     _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.B.U7, _title)
-                    ReportPrinter.Invoke(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
+                    ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
 
                     ReportPrinter.WriteBlankLine(_heMode)
                 End If
@@ -258,7 +258,7 @@ Namespace Reporting
                     _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoAa_Lower.SD, _yAxisLabel)
                     _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.Ba.L6, _title)
                     _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.Ba.U6, _title)
-                    ReportPrinter.Invoke(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
+                    ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
 
                     ReDim _rawCells(6) 'Clear the row
                     _rawCells(1) = StringTable.GetString(913860)
@@ -267,7 +267,7 @@ Namespace Reporting
                     _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoAa_Upper.SD, _yAxisLabel)
                     _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.Ba.L7, _title)
                     _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.Ba.U7, _title)
-                    ReportPrinter.Invoke(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
+                    ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
 
                     ReportPrinter.WriteBlankLine(_heMode)
                 End If
@@ -303,10 +303,10 @@ Namespace Reporting
                 ReportPrinter.ApplyFormatting(_heMode, 1, 0)
                 Dim s2 As String = _analysis.CLAlphaStr & StringTable.GetString(811571)
                 Dim s3 As String = _analysis.CLAlphaStr & StringTable.GetString(811582)
-                ReportPrinter.Invoke(StringTable.GetString(892831), 0, StringTable.GetString(913405), 0, StringTable.GetString(893770), 0, StringTable.GetString(914646), 0, s2, 0, s3, 0, _heMode)
+                ReportPrinter.WriteRow(StringTable.GetString(892831), 0, StringTable.GetString(913405), 0, StringTable.GetString(893770), 0, StringTable.GetString(914646), 0, s2, 0, s3, 0, _heMode)
 
                 ReportPrinter.ApplyFormatting(_heMode, 1, 1)
-                ReportPrinter.Invoke(StringTable.GetString(796405), 0, StringTable.GetString(914224), 0, StringTable.GetString(340963), 0, StringTable.GetString(811639), 0, StringTable.GetString(913759), 0, StringTable.GetString(913759), 0, _heMode)
+                ReportPrinter.WriteRow(StringTable.GetString(796405), 0, StringTable.GetString(914224), 0, StringTable.GetString(340963), 0, StringTable.GetString(811639), 0, StringTable.GetString(913759), 0, StringTable.GetString(913759), 0, _heMode)
 
                 ReportPrinter.ApplyFormatting(_heMode, 0, 0)
                 If _analysis.MeanDiffType = 1 Then
@@ -317,7 +317,7 @@ Namespace Reporting
                     _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.SD, _yAxisLabel)
                     _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.LCL, _title)
                     _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.UCL, _title)
-                    ReportPrinter.Invoke(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
+                    ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
 
                     ReDim _rawCells(6) 'Clear the row
                     _rawCells(1) = StringTable.GetString(913860)
@@ -326,7 +326,7 @@ Namespace Reporting
                     _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.SD, _yAxisLabel)
                     _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.LCL, _title)
                     _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.UCL, _title)
-                    ReportPrinter.Invoke(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
+                    ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
 
                     ReportPrinter.WriteBlankLine(_heMode)
                 End If
@@ -339,7 +339,7 @@ Namespace Reporting
                     _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoAa_Lower.SD, _yAxisLabel)
                     _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.LoAa_Lower.LCL, _title)
                     _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.LoAa_Lower.UCL, _title)
-                    ReportPrinter.Invoke(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
+                    ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
 
                     ReDim _rawCells(6) 'Clear the row
                     _rawCells(1) = StringTable.GetString(913860)
@@ -348,7 +348,7 @@ Namespace Reporting
                     _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoAa_Upper.SD, _yAxisLabel)
                     _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.LoAa_Upper.LCL, _title)
                     _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.LoAa_Upper.UCL, _title)
-                    ReportPrinter.Invoke(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
+                    ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
 
                     ReportPrinter.WriteBlankLine(_heMode)
                 End If
@@ -382,10 +382,10 @@ Namespace Reporting
 
                 ReportPrinter.ApplyFormatting(_heMode, 1, 1)
                 ' Four header lines, each with six cells, matching the six cells of the data rows.
-                ReportPrinter.Invoke(StringTable.GetString(915714), 0, StringTable.GetString(915735), 0, StringTable.GetString(463147), 0, StringTable.GetString(463147), 0, StringTable.GetString(463147), 0, StringTable.GetString(915756), 0, _heMode)
-                ReportPrinter.Invoke(StringTable.GetString(915781), 0, StringTable.GetString(915802), 0, StringTable.GetString(915073), 0, StringTable.GetString(915823), 0, StringTable.GetString(915043), 0, StringTable.GetString(915840), 0, _heMode)
-                ReportPrinter.Invoke(StringTable.GetString(11508), 0, StringTable.GetString(808044), 0, StringTable.GetString(915143), 0, StringTable.GetString(915865), 0, StringTable.GetString(915882), 0, StringTable.GetString(915899), 0, _heMode)
-                ReportPrinter.Invoke(StringTable.GetString(915924), 0, StringTable.GetString(915945), 0, StringTable.GetString(915966), 0, StringTable.GetString(915983), 0, StringTable.GetString(916000), 0, StringTable.GetString(916017), 0, _heMode)
+                ReportPrinter.WriteRow(StringTable.GetString(915714), 0, StringTable.GetString(915735), 0, StringTable.GetString(463147), 0, StringTable.GetString(463147), 0, StringTable.GetString(463147), 0, StringTable.GetString(915756), 0, _heMode)
+                ReportPrinter.WriteRow(StringTable.GetString(915781), 0, StringTable.GetString(915802), 0, StringTable.GetString(915073), 0, StringTable.GetString(915823), 0, StringTable.GetString(915043), 0, StringTable.GetString(915840), 0, _heMode)
+                ReportPrinter.WriteRow(StringTable.GetString(11508), 0, StringTable.GetString(808044), 0, StringTable.GetString(915143), 0, StringTable.GetString(915865), 0, StringTable.GetString(915882), 0, StringTable.GetString(915899), 0, _heMode)
+                ReportPrinter.WriteRow(StringTable.GetString(915924), 0, StringTable.GetString(915945), 0, StringTable.GetString(915966), 0, StringTable.GetString(915983), 0, StringTable.GetString(916000), 0, StringTable.GetString(916017), 0, _heMode)
 
                 ReportPrinter.ApplyFormatting(_heMode, 0, 0)
                 ' ParagraphValues(0) of item 30 selects the rows. A value of 1 writes the B row, 0
@@ -399,7 +399,7 @@ Namespace Reporting
                     _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.Sigma2_dw, _yAxisLabel)
                     _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.Sigma2_d, _yAxisLabel)
                     _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.Var_LoA, _yAxisLabel)
-                    ReportPrinter.Invoke(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
+                    ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
                 End If
 
                 If _measurementItems(30).ParagraphValues(0) = 0 Or _measurementItems(30).ParagraphValues(0) = 2 Then
@@ -410,7 +410,7 @@ Namespace Reporting
                     _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.Sigma2_dwa, _yAxisLabel)
                     _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.Sigma2_da, _yAxisLabel)
                     _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.Var_LoAa, _yAxisLabel)
-                    ReportPrinter.Invoke(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
+                    ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
                 End If
 
                 ReportPrinter.WriteBlankLine(_heMode)
@@ -444,10 +444,10 @@ Namespace Reporting
                 ReportPrinter.ApplyFormatting(_heMode, 1, 1)
                 ' Header lines two and three are the same as in the variance table; only the first
                 ' and last lines differ.
-                ReportPrinter.Invoke(StringTable.GetString(915714), 0, StringTable.GetString(916227), 0, StringTable.GetString(916248), 0, StringTable.GetString(916248), 0, StringTable.GetString(916248), 0, StringTable.GetString(916265), 0, _heMode)
-                ReportPrinter.Invoke(StringTable.GetString(915781), 0, StringTable.GetString(915802), 0, StringTable.GetString(915073), 0, StringTable.GetString(915823), 0, StringTable.GetString(915043), 0, StringTable.GetString(915840), 0, _heMode)
-                ReportPrinter.Invoke(StringTable.GetString(11508), 0, StringTable.GetString(808044), 0, StringTable.GetString(915143), 0, StringTable.GetString(915865), 0, StringTable.GetString(915882), 0, StringTable.GetString(915899), 0, _heMode)
-                ReportPrinter.Invoke(StringTable.GetString(915924), 0, StringTable.GetString(916290), 0, StringTable.GetString(916311), 0, StringTable.GetString(916328), 0, StringTable.GetString(916345), 0, StringTable.GetString(916362), 0, _heMode)
+                ReportPrinter.WriteRow(StringTable.GetString(915714), 0, StringTable.GetString(916227), 0, StringTable.GetString(916248), 0, StringTable.GetString(916248), 0, StringTable.GetString(916248), 0, StringTable.GetString(916265), 0, _heMode)
+                ReportPrinter.WriteRow(StringTable.GetString(915781), 0, StringTable.GetString(915802), 0, StringTable.GetString(915073), 0, StringTable.GetString(915823), 0, StringTable.GetString(915043), 0, StringTable.GetString(915840), 0, _heMode)
+                ReportPrinter.WriteRow(StringTable.GetString(11508), 0, StringTable.GetString(808044), 0, StringTable.GetString(915143), 0, StringTable.GetString(915865), 0, StringTable.GetString(915882), 0, StringTable.GetString(915899), 0, _heMode)
+                ReportPrinter.WriteRow(StringTable.GetString(915924), 0, StringTable.GetString(916290), 0, StringTable.GetString(916311), 0, StringTable.GetString(916328), 0, StringTable.GetString(916345), 0, StringTable.GetString(916362), 0, _heMode)
 
                 ReportPrinter.ApplyFormatting(_heMode, 0, 0)
                 If _measurementItems(30).ParagraphValues(0) = 1 Or _measurementItems(30).ParagraphValues(0) = 2 Then
@@ -461,7 +461,7 @@ Namespace Reporting
                     _rawCells(4) = ValueFormatter.FormatValue(Math.Sqrt(_analysis.D.Sigma2_dw), _yAxisLabel)
                     _rawCells(5) = ValueFormatter.FormatValue(Math.Sqrt(_analysis.D.Sigma2_d), _yAxisLabel)
                     _rawCells(6) = ValueFormatter.FormatValue(Math.Sqrt(_analysis.D.Var_LoA), _yAxisLabel)
-                    ReportPrinter.Invoke(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
+                    ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
                 End If
 
                 If _measurementItems(30).ParagraphValues(0) = 0 Or _measurementItems(30).ParagraphValues(0) = 2 Then
@@ -472,7 +472,7 @@ Namespace Reporting
                     _rawCells(4) = ValueFormatter.FormatValue(Math.Sqrt(_analysis.D.Sigma2_dwa), _yAxisLabel)
                     _rawCells(5) = ValueFormatter.FormatValue(Math.Sqrt(_analysis.D.Sigma2_da), _yAxisLabel)
                     _rawCells(6) = ValueFormatter.FormatValue(Math.Sqrt(_analysis.D.Var_LoAa), _yAxisLabel)
-                    ReportPrinter.Invoke(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
+                    ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
                 End If
 
                 ReportPrinter.WriteBlankLine(_heMode)

@@ -47,7 +47,7 @@ Partial Friend NotInheritable Class BoxPlotDataBuilder
 					'Add column heads
 					ReportPrinter.ApplyTabStops(colRuler, _document)
 					ReportPrinter.WriteCells("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, _document)
-					ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(623777), 0, StringTable.GetString(204463), 0, StringTable.GetString(811639), 0, StringTable.GetString(81888), 0, StringTable.GetString(81903), 0, _document)
+					ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(623777), 0, StringTable.GetString(204463), 0, StringTable.GetString(811639), 0, StringTable.GetString(81888), 0, StringTable.GetString(81903), 0, _document)
 					
 					ReportPrinter.ApplyFormatting(_document, 0, 0)
 					

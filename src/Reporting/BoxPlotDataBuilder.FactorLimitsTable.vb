@@ -68,11 +68,11 @@ Partial Friend NotInheritable Class BoxPlotDataBuilder
 								ReportPrinter.SetRulerSevenTabStops(x, 7, 0.5, 2.8, 3.8, 5.0, 6.2, 6.6, 7.3, 7.5, 0, 1, 1, 1, 1, 1, 1, 0)
 								ReportPrinter.ApplyTabStops(x, _document)
 								ReportPrinter.ApplyFormatting(_document, 1, 0)
-								ReportPrinter.Invoke("", 0, StringTable.GetString(900449), 0, "", 0, _
+								ReportPrinter.WriteRow("", 0, StringTable.GetString(900449), 0, "", 0, _
 								StringTable.GetString(416322) & (_options.ConfLevelStr & StringTable.GetString(29085)), 0, _
 								StringTable.GetString(416393) & (_options.ConfLevelStr & StringTable.GetString(29085)), 0, _document)
-								ReportPrinter.Invoke("", 0, StringTable.GetString(204463), 0, StringTable.GetString(128886), 0, StringTable.GetString(901403), 0, StringTable.GetString(901403), 0, _document)
-								ReportPrinter.Invoke(StringTable.GetString(690126), 0, StringTable.GetString(808044), 0, StringTable.GetString(340974), 0, StringTable.GetString(847078) & RTtl, 0, StringTable.GetString(847078) & RTtl, 0, _document)
+								ReportPrinter.WriteRow("", 0, StringTable.GetString(204463), 0, StringTable.GetString(128886), 0, StringTable.GetString(901403), 0, StringTable.GetString(901403), 0, _document)
+								ReportPrinter.WriteRow(StringTable.GetString(690126), 0, StringTable.GetString(808044), 0, StringTable.GetString(340974), 0, StringTable.GetString(847078) & RTtl, 0, StringTable.GetString(847078) & RTtl, 0, _document)
 								ReportPrinter.ApplyFormatting(_document, 0, 0)
 								BarChts = _lastSectionIndex > 0
 							End If

@@ -123,13 +123,13 @@ Namespace Reporting
                                 ReportPrinter.ApplyFormatting(_document, 1, 0)
 
                                 If _reportKind = 430 Then
-                                    ReportPrinter.Invoke("", 0, StringTable.GetString(900449), 0, "", 0, StringTable.GetString(416322) & _options.ConfLevelStr & StringTable.GetString(29085), 0, StringTable.GetString(416393) & _options.ConfLevelStr & StringTable.GetString(29085), 0, _document)
-                                    ReportPrinter.Invoke("", 0, StringTable.GetString(204463), 0, StringTable.GetString(128886), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, _document)
-                                    ReportPrinter.Invoke(StringTable.GetString(690126), 0, StringTable.GetString(808044), 0, StringTable.GetString(340974), 0, StringTable.GetString(902591), 0, StringTable.GetString(902591), 0, _document)
+                                    ReportPrinter.WriteRow("", 0, StringTable.GetString(900449), 0, "", 0, StringTable.GetString(416322) & _options.ConfLevelStr & StringTable.GetString(29085), 0, StringTable.GetString(416393) & _options.ConfLevelStr & StringTable.GetString(29085), 0, _document)
+                                    ReportPrinter.WriteRow("", 0, StringTable.GetString(204463), 0, StringTable.GetString(128886), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, _document)
+                                    ReportPrinter.WriteRow(StringTable.GetString(690126), 0, StringTable.GetString(808044), 0, StringTable.GetString(340974), 0, StringTable.GetString(902591), 0, StringTable.GetString(902591), 0, _document)
                                 Else
-                                    ReportPrinter.Invoke("", 0, StringTable.GetString(900449), 0, "", 0, StringTable.GetString(416322) & _options.ConfLevelStr & StringTable.GetString(29085), 0, StringTable.GetString(416393) & _options.ConfLevelStr & StringTable.GetString(29085), 0, _document)
-                                    ReportPrinter.Invoke("", 0, StringTable.GetString(204463), 0, StringTable.GetString(128886), 0, StringTable.GetString(901403), 0, StringTable.GetString(901403), 0, _document)
-                                    ReportPrinter.Invoke(StringTable.GetString(690126), 0, StringTable.GetString(808044), 0, StringTable.GetString(340974), 0, StringTable.GetString(847078) & NB, 0, StringTable.GetString(847078) & NB, 0, _document)
+                                    ReportPrinter.WriteRow("", 0, StringTable.GetString(900449), 0, "", 0, StringTable.GetString(416322) & _options.ConfLevelStr & StringTable.GetString(29085), 0, StringTable.GetString(416393) & _options.ConfLevelStr & StringTable.GetString(29085), 0, _document)
+                                    ReportPrinter.WriteRow("", 0, StringTable.GetString(204463), 0, StringTable.GetString(128886), 0, StringTable.GetString(901403), 0, StringTable.GetString(901403), 0, _document)
+                                    ReportPrinter.WriteRow(StringTable.GetString(690126), 0, StringTable.GetString(808044), 0, StringTable.GetString(340974), 0, StringTable.GetString(847078) & NB, 0, StringTable.GetString(847078) & NB, 0, _document)
                                 End If
 
                                 ReportPrinter.ApplyFormatting(_document, 0, 0)

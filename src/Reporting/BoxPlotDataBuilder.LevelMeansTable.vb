@@ -61,9 +61,9 @@ Partial Friend NotInheritable Class BoxPlotDataBuilder
                             ReportPrinter.SetRulerSevenTabStops(TabRuler, 8L, 0.5, 2.2, 3.3, 4.4, 5.5, 6.6, 7.1, 7.4, 0, 1, 1, 1, 1, 1, 1, 1)
                             ReportPrinter.ApplyTabStops(TabRuler, _document)
                             ReportPrinter.ApplyFormatting(_document, 1, 0)
-                            ReportPrinter.Invoke("", 0, "", 0, StringTable.GetString(900000), 0, "", 0, StringTable.GetString(416322) & _options.ConfLevelStr & StringTable.GetString(29085), 0, StringTable.GetString(416393) & _options.ConfLevelStr & StringTable.GetString(29085), 0, _document)
-                            ReportPrinter.Invoke("", 0, "", 0, StringTable.GetString(799939), 0, StringTable.GetString(128886), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, _document)
-                            ReportPrinter.Invoke(StringTable.GetString(437238), 0, StringTable.GetString(623777), 0, StringTable.GetString(204463), 0, StringTable.GetString(340974), 0, StringTable.GetString(900085), 0, StringTable.GetString(900085), 0, _document)
+                            ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(900000), 0, "", 0, StringTable.GetString(416322) & _options.ConfLevelStr & StringTable.GetString(29085), 0, StringTable.GetString(416393) & _options.ConfLevelStr & StringTable.GetString(29085), 0, _document)
+                            ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(799939), 0, StringTable.GetString(128886), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, _document)
+                            ReportPrinter.WriteRow(StringTable.GetString(437238), 0, StringTable.GetString(623777), 0, StringTable.GetString(204463), 0, StringTable.GetString(340974), 0, StringTable.GetString(900085), 0, StringTable.GetString(900085), 0, _document)
                             ReportPrinter.ApplyFormatting(_document, 0, 0)
                             ' After a header block, the group title is shown again above the next
                             ' sub-heading.

@@ -52,9 +52,9 @@ Namespace Reporting
                         ReportPrinter.WriteSectionTitle(Heading, 0, _document)
                         ReportPrinter.WriteBlankLine(_document)
                         ReportPrinter.ApplyTabStops(Tabs, _document)
-                        ReportPrinter.Invoke("", 0, StringTable.GetString(584088), 0, StringTable.GetString(128886), 0, StringTable.GetString(899368), 0, "", 0, "", 0, _document)
-                        ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(340974), 0, StringTable.GetString(899391), 0, "", 0, StringTable.GetString(796544), 0, _document)
-                        ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(899406), 0, StringTable.GetString(899415), 0, StringTable.GetString(899426), 0, StringTable.GetString(817308), 0, StringTable.GetString(898812) & _options.AlphaTestsStr & StringTable.GetString(898819), 0, _document)
+                        ReportPrinter.WriteRow("", 0, StringTable.GetString(584088), 0, StringTable.GetString(128886), 0, StringTable.GetString(899368), 0, "", 0, "", 0, _document)
+                        ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(340974), 0, StringTable.GetString(899391), 0, "", 0, StringTable.GetString(796544), 0, _document)
+                        ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(899406), 0, StringTable.GetString(899415), 0, StringTable.GetString(899426), 0, StringTable.GetString(817308), 0, StringTable.GetString(898812) & _options.AlphaTestsStr & StringTable.GetString(898819), 0, _document)
                         ReportPrinter.ApplyFormatting(_document, 0, 0)
                     End With
                 End If
@@ -128,9 +128,9 @@ Namespace Reporting
                         ReportPrinter.ApplyTabStops(Tabs, _document)
                         ReportPrinter.ApplyFormatting(_document, 1, 0)
                         ReportPrinter.WriteBlankLine(_document)
-                        ReportPrinter.Invoke("", 0, StringTable.GetString(584088), 0, StringTable.GetString(128886), 0, StringTable.GetString(416322) & _options.ConfLevelStr & StringTable.GetString(29085), 0, StringTable.GetString(416393) & _options.ConfLevelStr & StringTable.GetString(29085), 0, _document)
-                        ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(340974), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, _document)
-                        ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(899406), 0, StringTable.GetString(899415), 0, StringTable.GetString(899615), 0, StringTable.GetString(899615), 0, _document)
+                        ReportPrinter.WriteRow("", 0, StringTable.GetString(584088), 0, StringTable.GetString(128886), 0, StringTable.GetString(416322) & _options.ConfLevelStr & StringTable.GetString(29085), 0, StringTable.GetString(416393) & _options.ConfLevelStr & StringTable.GetString(29085), 0, _document)
+                        ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(340974), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, _document)
+                        ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(899406), 0, StringTable.GetString(899415), 0, StringTable.GetString(899615), 0, StringTable.GetString(899615), 0, _document)
                         ReportPrinter.ApplyFormatting(_document, 0, 0)
                     End With
                 End If

@@ -86,10 +86,10 @@ Partial Friend NotInheritable Class BoxPlotDataBuilder
 
                             ' Three header lines follow; each call fills the six tab-stop columns
                             ' in order.
-                            ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, StringTable.GetString(416322) + _options.ConfLevelStr + StringTable.GetString(29085), 0, StringTable.GetString(416393) + _options.ConfLevelStr + StringTable.GetString(29085), 0, _document)
+                            ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, StringTable.GetString(416322) + _options.ConfLevelStr + StringTable.GetString(29085), 0, StringTable.GetString(416393) + _options.ConfLevelStr + StringTable.GetString(29085), 0, _document)
 
-                            ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, StringTable.GetString(906141), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, _document)
-                            ReportPrinter.Invoke(StringTable.GetString(553675), 0, _options.Mdl.VLab(_options.YPos), 0, _options.Mdl.VLab(_options.YPos), 0, StringTable.GetString(568862), 0, StringTable.GetString(797841), 0, StringTable.GetString(797841), 0, _document)
+                            ReportPrinter.WriteRow("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, StringTable.GetString(906141), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, _document)
+                            ReportPrinter.WriteRow(StringTable.GetString(553675), 0, _options.Mdl.VLab(_options.YPos), 0, _options.Mdl.VLab(_options.YPos), 0, StringTable.GetString(568862), 0, StringTable.GetString(797841), 0, StringTable.GetString(797841), 0, _document)
 
                             ReportPrinter.ApplyFormatting(_document, 0, 0)
                         End If
@@ -108,7 +108,7 @@ Partial Friend NotInheritable Class BoxPlotDataBuilder
                         _rowValues(5) = ValueFormatter.FormatValue(CurrentObservation.Pred.MeanLimits.Lower, _options.Fmt(14))
                         _rowValues(6) = ValueFormatter.FormatValue(CurrentObservation.Pred.MeanLimits.Upper, _options.Fmt(14))
 
-                        ReportPrinter.Invoke(_rowValues(1), _rowCounter, _rowValues(2), _rowCounter, _rowValues(3), _rowCounter, _rowValues(4), _rowCounter, _rowValues(5), _rowCounter, _rowValues(6), _rowCounter, _document)
+                        ReportPrinter.WriteRow(_rowValues(1), _rowCounter, _rowValues(2), _rowCounter, _rowValues(3), _rowCounter, _rowValues(4), _rowCounter, _rowValues(5), _rowCounter, _rowValues(6), _rowCounter, _document)
                     End If
 
 
@@ -133,10 +133,10 @@ Partial Friend NotInheritable Class BoxPlotDataBuilder
 
                             ReportPrinter.ApplyFormatting(_document, 1, 0)
 
-                            ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, StringTable.GetString(416322) + _options.ConfLevelStr + StringTable.GetString(29085), 0, StringTable.GetString(416393) + _options.ConfLevelStr + StringTable.GetString(29085), 0, _document)
+                            ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, StringTable.GetString(416322) + _options.ConfLevelStr + StringTable.GetString(29085), 0, StringTable.GetString(416393) + _options.ConfLevelStr + StringTable.GetString(29085), 0, _document)
 
-                            ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, StringTable.GetString(906141), 0, StringTable.GetString(906158), 0, StringTable.GetString(906158), 0, _document)
-                            ReportPrinter.Invoke(StringTable.GetString(553675), 0, _options.Mdl.VLab(_options.YPos), 0, _options.Mdl.VLab(_options.YPos), 0, StringTable.GetString(568862), 0, StringTable.GetString(863793), 0, StringTable.GetString(863793), 0, _document)
+                            ReportPrinter.WriteRow("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, StringTable.GetString(906141), 0, StringTable.GetString(906158), 0, StringTable.GetString(906158), 0, _document)
+                            ReportPrinter.WriteRow(StringTable.GetString(553675), 0, _options.Mdl.VLab(_options.YPos), 0, _options.Mdl.VLab(_options.YPos), 0, StringTable.GetString(568862), 0, StringTable.GetString(863793), 0, StringTable.GetString(863793), 0, _document)
 
                             ReportPrinter.ApplyFormatting(_document, 0, 0)
                         End If
@@ -150,7 +150,7 @@ Partial Friend NotInheritable Class BoxPlotDataBuilder
                         _rowValues(5) = ValueFormatter.FormatValue(CurrentObservation.Pred.PredLimits.Lower, _options.Fmt(14))
                         _rowValues(6) = ValueFormatter.FormatValue(CurrentObservation.Pred.PredLimits.Upper, _options.Fmt(14))
 
-                        ReportPrinter.Invoke(_rowValues(1), _rowCounter, _rowValues(2), _rowCounter, _rowValues(3), _rowCounter, _rowValues(4), _rowCounter, _rowValues(5), _rowCounter, _rowValues(6), _rowCounter, _document)
+                        ReportPrinter.WriteRow(_rowValues(1), _rowCounter, _rowValues(2), _rowCounter, _rowValues(3), _rowCounter, _rowValues(4), _rowCounter, _rowValues(5), _rowCounter, _rowValues(6), _rowCounter, _document)
                     End If
 
                 Case 3
@@ -174,10 +174,10 @@ Partial Friend NotInheritable Class BoxPlotDataBuilder
 
                             ReportPrinter.ApplyFormatting(_document, 1, 0)
 
-                            ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, StringTable.GetString(100909), 0, StringTable.GetString(841802), 0, _document)
+                            ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, StringTable.GetString(100909), 0, StringTable.GetString(841802), 0, _document)
 
-                            ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, "", 0, StringTable.GetString(804509), 0, StringTable.GetString(906181), 0, _document)
-                            ReportPrinter.Invoke(StringTable.GetString(553675), 0, _options.Mdl.VLab(_options.YPos), 0, _options.Mdl.VLab(_options.YPos), 0, StringTable.GetString(57007), 0, StringTable.GetString(340974), 0, StringTable.GetString(906196), 0, _document)
+                            ReportPrinter.WriteRow("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, "", 0, StringTable.GetString(804509), 0, StringTable.GetString(906181), 0, _document)
+                            ReportPrinter.WriteRow(StringTable.GetString(553675), 0, _options.Mdl.VLab(_options.YPos), 0, _options.Mdl.VLab(_options.YPos), 0, StringTable.GetString(57007), 0, StringTable.GetString(340974), 0, StringTable.GetString(906196), 0, _document)
 
                             ReportPrinter.ApplyFormatting(_document, 0, 0)
                         End If
@@ -198,7 +198,7 @@ Partial Friend NotInheritable Class BoxPlotDataBuilder
                             _rowValues(5) = ValueFormatter.FormatValue(_rowValues(5), _options.Fmt(7))
                         End If
 
-                        ReportPrinter.Invoke(_rowValues(1), _rowCounter, _rowValues(2), _rowCounter, _rowValues(3), _rowCounter, _rowValues(4), _rowCounter, _rowValues(5), _rowCounter, _rowValues(6), _rowCounter, _document)
+                        ReportPrinter.WriteRow(_rowValues(1), _rowCounter, _rowValues(2), _rowCounter, _rowValues(3), _rowCounter, _rowValues(4), _rowCounter, _rowValues(5), _rowCounter, _rowValues(6), _rowCounter, _document)
                     End If
 
             End Select

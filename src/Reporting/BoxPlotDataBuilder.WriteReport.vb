@@ -112,9 +112,9 @@ Partial Friend NotInheritable Class BoxPlotDataBuilder
                             ReportPrinter.WriteRow("", 0, StringTable.GetString(204463), 0, StringTable.GetString(128886), 0, StringTable.GetString(899391), 0, StringTable.GetString(900476), 0, StringTable.GetString(810189), 0, StringTable.GetString(796544), 0, _document)
                             ReportPrinter.WriteRow(StringTable.GetString(690126), 0, StringTable.GetString(808044), 0, StringTable.GetString(340974), 0, StringTable.GetString(900497), 0, StringTable.GetString(817308), 0, StringTable.GetString(900518), 0, StringTable.GetString(898812) & _options.AlphaTestsStr & StringTable.GetString(900535), 0, _document)
                         Else
-                            ReportPrinter.Invoke("", 0, StringTable.GetString(900449), 0, "", 0, StringTable.GetString(899368), 0, "", 0, "", 0, _document)
-                            ReportPrinter.Invoke("", 0, StringTable.GetString(204463), 0, StringTable.GetString(128886), 0, StringTable.GetString(899391), 0, "", 0, StringTable.GetString(796544), 0, _document)
-                            ReportPrinter.Invoke(StringTable.GetString(690126), 0, StringTable.GetString(808044), 0, StringTable.GetString(340974), 0, StringTable.GetString(900497), 0, StringTable.GetString(817308), 0, StringTable.GetString(898812) & _options.AlphaTestsStr & StringTable.GetString(898819), 0, _document)
+                            ReportPrinter.WriteRow("", 0, StringTable.GetString(900449), 0, "", 0, StringTable.GetString(899368), 0, "", 0, "", 0, _document)
+                            ReportPrinter.WriteRow("", 0, StringTable.GetString(204463), 0, StringTable.GetString(128886), 0, StringTable.GetString(899391), 0, "", 0, StringTable.GetString(796544), 0, _document)
+                            ReportPrinter.WriteRow(StringTable.GetString(690126), 0, StringTable.GetString(808044), 0, StringTable.GetString(340974), 0, StringTable.GetString(900497), 0, StringTable.GetString(817308), 0, StringTable.GetString(898812) & _options.AlphaTestsStr & StringTable.GetString(898819), 0, _document)
                         End If
 
                         'Move the points to the first print position

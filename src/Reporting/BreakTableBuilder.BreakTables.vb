@@ -37,11 +37,11 @@ Namespace Reporting
 
                 Case Is = 4
                     ReportPrinter.ApplyTabStops(_rulers(4), Header)
-                    ReportPrinter.Invoke(Factors(1).VarName, 0, Factors(2).VarName, 0, Factors(3).VarName, 0, Factors(4).VarName, 0, StringTable.GetString(623777), 0, Header)
+                    ReportPrinter.WriteRow(Factors(1).VarName, 0, Factors(2).VarName, 0, Factors(3).VarName, 0, Factors(4).VarName, 0, StringTable.GetString(623777), 0, Header)
 
                 Case Is = 5
                     ReportPrinter.ApplyTabStops(_rulers(5), Header)
-                    ReportPrinter.Invoke(Factors(1).VarName, 0, Factors(2).VarName, 0, Factors(3).VarName, 0, Factors(4).VarName, 0, Factors(5).VarName, 0, StringTable.GetString(623777), 0, Header)
+                    ReportPrinter.WriteRow(Factors(1).VarName, 0, Factors(2).VarName, 0, Factors(3).VarName, 0, Factors(4).VarName, 0, Factors(5).VarName, 0, StringTable.GetString(623777), 0, Header)
 
                 Case Is = 6
                     ReportPrinter.ApplyTabStops(_rulers(6), Header)
@@ -112,11 +112,11 @@ Namespace Reporting
 
 
                     Case Is = 4
-                        ReportPrinter.Invoke(vd(1, Stepping), DoubleFlag, vd(2, Stepping), DoubleFlag, vd(3, Stepping), DoubleFlag, vd(4, Stepping), DoubleFlag, Title, DoubleFlag, Header)
+                        ReportPrinter.WriteRow(vd(1, Stepping), DoubleFlag, vd(2, Stepping), DoubleFlag, vd(3, Stepping), DoubleFlag, vd(4, Stepping), DoubleFlag, Title, DoubleFlag, Header)
 
 
                     Case Is = 5
-                        ReportPrinter.Invoke(vd(1, Stepping), DoubleFlag, vd(2, Stepping), DoubleFlag, vd(3, Stepping), DoubleFlag, vd(4, Stepping), DoubleFlag, vd(5, Stepping), DoubleFlag, Title, DoubleFlag, Header)
+                        ReportPrinter.WriteRow(vd(1, Stepping), DoubleFlag, vd(2, Stepping), DoubleFlag, vd(3, Stepping), DoubleFlag, vd(4, Stepping), DoubleFlag, vd(5, Stepping), DoubleFlag, Title, DoubleFlag, Header)
 
 
                     Case Is = 6

@@ -34,13 +34,13 @@ Namespace Reporting
                 Call ReportPrinter.ApplyFormatting(Header, 1, 0)
                 ' Column captions. CStr follows the current culture, so a Quality of 0.95 may
                 ' print as "0.95" or "0,95".
-                Call ReportPrinter.Invoke(StringTable.GetString(892831), 0,
+                Call ReportPrinter.WriteRow(StringTable.GetString(892831), 0,
                                           StringTable.GetString(553478), 0,
                                           StringTable.GetString(811881), 0,
                                           CStr(Quality) & StringTable.GetString(912599), 0,
                                           CStr(Quality) & StringTable.GetString(912614), 0,
                                           Header)
-                Call ReportPrinter.Invoke(StringTable.GetString(340278), 0,
+                Call ReportPrinter.WriteRow(StringTable.GetString(340278), 0,
                                           StringTable.GetString(340963), 0,
                                           StringTable.GetString(804524), 0,
                                           StringTable.GetString(847078), 0,
@@ -58,7 +58,7 @@ Namespace Reporting
                 _rowValues(4) = ValueFormatter.FormatValue(PrimaryStyle.LowerLimit, Suffix)
                 _rowValues(5) = ValueFormatter.FormatValue(PrimaryStyle.UpperLimit, Suffix)
                 ' The label column passes 0 and every value column passes DoubleFlag.
-                Call ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), DoubleFlag, _rowValues(3), DoubleFlag,
+                Call ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), DoubleFlag, _rowValues(3), DoubleFlag,
                                           _rowValues(4), DoubleFlag, _rowValues(5), DoubleFlag, Header)
 
                 _rowValues(1) = StringTable.GetString(1339013)
@@ -66,7 +66,7 @@ Namespace Reporting
                 _rowValues(3) = ValueFormatter.FormatValue(SecondaryStyle.StandardError, Suffix)
                 _rowValues(4) = ValueFormatter.FormatValue(SecondaryStyle.LowerLimit, Suffix)
                 _rowValues(5) = ValueFormatter.FormatValue(SecondaryStyle.UpperLimit, Suffix)
-                Call ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), DoubleFlag, _rowValues(3), DoubleFlag,
+                Call ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), DoubleFlag, _rowValues(3), DoubleFlag,
                                           _rowValues(4), DoubleFlag, _rowValues(5), DoubleFlag, Header)
 
                 _rowValues(1) = StringTable.GetString(1339060)
@@ -74,7 +74,7 @@ Namespace Reporting
                 _rowValues(3) = ValueFormatter.FormatValue(TertiaryStyle.StandardError, Suffix)
                 _rowValues(4) = ValueFormatter.FormatValue(TertiaryStyle.LowerLimit, Suffix)
                 _rowValues(5) = ValueFormatter.FormatValue(TertiaryStyle.UpperLimit, Suffix)
-                Call ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), DoubleFlag, _rowValues(3), DoubleFlag,
+                Call ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), DoubleFlag, _rowValues(3), DoubleFlag,
                                           _rowValues(4), DoubleFlag, _rowValues(5), DoubleFlag, Header)
 
                 _rowValues(1) = StringTable.GetString(1339113)
@@ -84,7 +84,7 @@ Namespace Reporting
                 _rowValues(3) = ""
                 _rowValues(4) = ""
                 _rowValues(5) = ""
-                Call ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), DoubleFlag, _rowValues(3), DoubleFlag,
+                Call ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), DoubleFlag, _rowValues(3), DoubleFlag,
                                           _rowValues(4), DoubleFlag, _rowValues(5), DoubleFlag, Header)
 
                 Call ReportPrinter.WriteBlankLine(Header)

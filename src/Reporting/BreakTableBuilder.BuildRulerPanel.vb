@@ -53,7 +53,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
             ReportPrinter.ApplyFormatting(Header, 1, 0)
 
             If d = 1 Then
-                ReportPrinter.Invoke( _
+                ReportPrinter.WriteRow( _
                     StringTable.GetString(797597), 0, _
                     StringTable.GetString(892831), 0, _
                     StringTable.GetString(128886), 0, _
@@ -63,7 +63,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
 
                 ' The threshold is written into the header text, so the printed value always
                 ' matches the one used for the decisions below.
-                ReportPrinter.Invoke( _
+                ReportPrinter.WriteRow( _
                     StringTable.GetString(1338094), 0, _
                     StringTable.GetString(895106), 0, _
                     StringTable.GetString(951429), 0, _
@@ -73,7 +73,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
 
             ElseIf d = 2 Then
 
-                ReportPrinter.Invoke( _
+                ReportPrinter.WriteRow( _
                     StringTable.GetString(797597), 0, _
                     StringTable.GetString(915714), 0, _
                     StringTable.GetString(128886), 0, _
@@ -81,7 +81,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
                     StringTable.GetString(892861), 0, _
                     StringTable.GetString(796544), 0, Header)
 
-                ReportPrinter.Invoke( _
+                ReportPrinter.WriteRow( _
                     StringTable.GetString(1338094), 0, _
                     StringTable.GetString(1338117), 0, _
                     StringTable.GetString(951429), 0, _
@@ -91,7 +91,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
 
             ElseIf d = 3 Then
 
-                ReportPrinter.Invoke( _
+                ReportPrinter.WriteRow( _
                     StringTable.GetString(797597), 0, _
                     StringTable.GetString(895106), 0, _
                     StringTable.GetString(128886), 0, _
@@ -99,7 +99,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
                     StringTable.GetString(892861), 0, _
                     StringTable.GetString(796544), 0, Header)
 
-                ReportPrinter.Invoke( _
+                ReportPrinter.WriteRow( _
                     StringTable.GetString(1338094), 0, _
                     StringTable.GetString(1338138), 0, _
                     StringTable.GetString(951429), 0, _
@@ -134,7 +134,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
                 _rowValues(6) = Caption
             End If
 
-            ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), DoubleFlag, _rowValues(3), DoubleFlag, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, Header)
+            ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), DoubleFlag, _rowValues(3), DoubleFlag, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, Header)
 
 
             ' The second and third rows reuse columns 2 to 4 from the first row. Only the label,
@@ -150,7 +150,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
                 _rowValues(6) = Nothing
             End If
 
-            ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), DoubleFlag, _rowValues(3), DoubleFlag, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, Header)
+            ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), DoubleFlag, _rowValues(3), DoubleFlag, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, Header)
 
 
             _rowValues(1) = StringTable.GetString(1338239)
@@ -164,7 +164,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
                 _rowValues(6) = Nothing
             End If
 
-            ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), DoubleFlag, _rowValues(3), DoubleFlag, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, Header)
+            ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), DoubleFlag, _rowValues(3), DoubleFlag, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, Header)
 
             ReportPrinter.WriteBlankLine(Header)
 

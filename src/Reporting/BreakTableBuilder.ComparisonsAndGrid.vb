@@ -32,9 +32,9 @@ Partial Friend NotInheritable Class BreakTableBuilder
 			ReportPrinter.WriteCells(StringTable.GetString(1339622), 0, Header)
 			ReportPrinter.ApplyTabStops(_rulers(15), Header)
 			ReportPrinter.ApplyFormatting(Header, 1, 0)
-			ReportPrinter.Invoke(StringTable.GetString(893770), 0, StringTable.GetString(553478), 0, StringTable.GetString(811881), 0, StringTable.GetString(50054), 0, StringTable.GetString(882732), 0, StringTable.GetString(1339673), 0, Header)
-			ReportPrinter.Invoke(StringTable.GetString(893770), 0, StringTable.GetString(553478), 0, StringTable.GetString(804524), 0, StringTable.GetString(50054), 0, StringTable.GetString(1339692), 0, StringTable.GetString(1339692), 0, Header)
-			ReportPrinter.Invoke(StringTable.GetString(348075), 0, StringTable.GetString(340963), 0, StringTable.GetString(1339711), 0, StringTable.GetString(387208), 0, StringTable.GetString(1339732), 0, StringTable.GetString(1339732), 0, Header)
+			ReportPrinter.WriteRow(StringTable.GetString(893770), 0, StringTable.GetString(553478), 0, StringTable.GetString(811881), 0, StringTable.GetString(50054), 0, StringTable.GetString(882732), 0, StringTable.GetString(1339673), 0, Header)
+			ReportPrinter.WriteRow(StringTable.GetString(893770), 0, StringTable.GetString(553478), 0, StringTable.GetString(804524), 0, StringTable.GetString(50054), 0, StringTable.GetString(1339692), 0, StringTable.GetString(1339692), 0, Header)
+			ReportPrinter.WriteRow(StringTable.GetString(348075), 0, StringTable.GetString(340963), 0, StringTable.GetString(1339711), 0, StringTable.GetString(387208), 0, StringTable.GetString(1339732), 0, StringTable.GetString(1339732), 0, Header)
 			ReportPrinter.ApplyFormatting(Header, 0, 0)
 
 			' Slot 0 is unused; each comparison row overwrites slots 1 to 6, with only the label
@@ -46,7 +46,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
 			_rowValues(4) = ValueFormatter.FormatValue(PrimaryStyle.Parameter, Source)
 			_rowValues(5) = ValueFormatter.FormatValue(PrimaryStyle.Probability, Category)
 			_rowValues(6) = ValueFormatter.FormatValue(PrimaryStyle.Probability2, Category)
-			ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), DoubleFlag, _rowValues(3), DoubleFlag, _rowValues(4), DoubleFlag, _rowValues(5), DoubleFlag, _rowValues(6), DoubleFlag, Header)
+			ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), DoubleFlag, _rowValues(3), DoubleFlag, _rowValues(4), DoubleFlag, _rowValues(5), DoubleFlag, _rowValues(6), DoubleFlag, Header)
 
 			_rowValues(1) = StringTable.GetString(1339013)
 			_rowValues(2) = ValueFormatter.FormatValue(SecondaryStyle.Statistic, Suffix)
@@ -54,7 +54,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
 			_rowValues(4) = ValueFormatter.FormatValue(SecondaryStyle.Parameter, Source)
 			_rowValues(5) = ValueFormatter.FormatValue(SecondaryStyle.Probability, Category)
 			_rowValues(6) = ValueFormatter.FormatValue(SecondaryStyle.Probability2, Category)
-			ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), DoubleFlag, _rowValues(3), DoubleFlag, _rowValues(4), DoubleFlag, _rowValues(5), DoubleFlag, _rowValues(6), DoubleFlag, Header)
+			ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), DoubleFlag, _rowValues(3), DoubleFlag, _rowValues(4), DoubleFlag, _rowValues(5), DoubleFlag, _rowValues(6), DoubleFlag, Header)
 
 			_rowValues(1) = StringTable.GetString(1339060)
 			_rowValues(2) = ValueFormatter.FormatValue(TertiaryStyle.Statistic, Suffix)
@@ -62,7 +62,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
 			_rowValues(4) = ValueFormatter.FormatValue(TertiaryStyle.Parameter, Source)
 			_rowValues(5) = ValueFormatter.FormatValue(TertiaryStyle.Probability, Category)
 			_rowValues(6) = ValueFormatter.FormatValue(TertiaryStyle.Probability2, Category)
-			ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), DoubleFlag, _rowValues(3), DoubleFlag, _rowValues(4), DoubleFlag, _rowValues(5), DoubleFlag, _rowValues(6), DoubleFlag, Header)
+			ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), DoubleFlag, _rowValues(3), DoubleFlag, _rowValues(4), DoubleFlag, _rowValues(5), DoubleFlag, _rowValues(6), DoubleFlag, Header)
 		Else
 			ReportPrinter.WriteBlankLine(Header)
 			ReportPrinter.WriteCells(StringTable.GetString(1339751), 0, Header)

@@ -98,14 +98,14 @@ Partial Friend NotInheritable Class BreakTableBuilder
             ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
 
             'Open the output table
-            ReportPrinter.Invoke(StringTable.GetString(893770), 0, StringTable.GetString(893770), 0, StringTable.GetString(362985) _
+            ReportPrinter.WriteRow(StringTable.GetString(893770), 0, StringTable.GetString(893770), 0, StringTable.GetString(362985) _
                                          , 0, StringTable.GetString(119935), 0, StringTable.GetString(892861), 0, StringTable.GetString(796544), 0, _
                                          Header)
 
 
             ' The last heading includes Bandwidth, so the decision column shows the significance
             ' level that the captions below compare against.
-            ReportPrinter.Invoke(StringTable.GetString(348075), 0, StringTable.GetString(487539) _
+            ReportPrinter.WriteRow(StringTable.GetString(348075), 0, StringTable.GetString(487539) _
                                           , 0, StringTable.GetString(947637), 0, StringTable.GetString(797856), 0, StringTable.GetString(799963) _
                                           , 0, StringTable.GetString(913744) & Bandwidth & StringTable.GetString(233983), 0, _
                                           Header)
@@ -136,7 +136,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
                     _rowValues(6) = Caption
                 End If
                 ' Only the third column is passed DoubleFlag; every other column gets 0.
-                ReportPrinter.Invoke(_rowValues(1), 0, _
+                ReportPrinter.WriteRow(_rowValues(1), 0, _
                                                 _rowValues(2), 0, _
                                                 _rowValues(3), DoubleFlag, _
                                                 _rowValues(4), 0, _
@@ -162,7 +162,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
                         _rowValues(6) = Caption
                     End If
 
-                    ReportPrinter.Invoke(_rowValues(1), 0, _
+                    ReportPrinter.WriteRow(_rowValues(1), 0, _
                               _rowValues(2), 0, _
                               _rowValues(3), DoubleFlag, _
                               _rowValues(4), 0, _
@@ -173,7 +173,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
                 Else
                     _rowValues(1) &= StringTable.GetString(193246)
 
-                    ReportPrinter.Invoke(_rowValues(1), 0, _
+                    ReportPrinter.WriteRow(_rowValues(1), 0, _
                              _rowValues(2), 0, _
                              _rowValues(3), 0, _
                              _rowValues(4), 0, _
@@ -202,7 +202,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
                 End If
 
 
-                ReportPrinter.Invoke(_rowValues(1), 0, _
+                ReportPrinter.WriteRow(_rowValues(1), 0, _
                             _rowValues(2), 0, _
                             _rowValues(3), DoubleFlag, _
                             _rowValues(4), 0, _
@@ -229,7 +229,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
                         _rowValues(6) = Caption
                     End If
 
-                    ReportPrinter.Invoke(_rowValues(1), 0, _
+                    ReportPrinter.WriteRow(_rowValues(1), 0, _
                                 _rowValues(2), 0, _
                                 _rowValues(3), 0, _
                                 _rowValues(4), 0, _
@@ -250,7 +250,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
                         _rowValues(6) = Caption
                     End If
 
-                    ReportPrinter.Invoke(_rowValues(1), 0, _
+                    ReportPrinter.WriteRow(_rowValues(1), 0, _
                                 _rowValues(2), 0, _
                                 _rowValues(3), 0, _
                                 _rowValues(4), 0, _
@@ -269,7 +269,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
                         _rowValues(6) = Caption
                     End If
 
-                    ReportPrinter.Invoke(_rowValues(1), 0, _
+                    ReportPrinter.WriteRow(_rowValues(1), 0, _
                                 _rowValues(2), 0, _
                                 _rowValues(3), 0, _
                                 _rowValues(4), 0, _
@@ -281,7 +281,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
                     ' Only the label is set, so this single row stands in for all three with every
                     ' other cell empty.
                     _rowValues(1) = StringTable.GetString(1340672)
-                    ReportPrinter.Invoke(_rowValues(1), 0, _
+                    ReportPrinter.WriteRow(_rowValues(1), 0, _
                              _rowValues(2), 0, _
                              _rowValues(3), 0, _
                              _rowValues(4), 0, _

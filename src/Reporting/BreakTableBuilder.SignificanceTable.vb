@@ -30,13 +30,13 @@ Partial Friend NotInheritable Class BreakTableBuilder
         End If
         ReportPrinter.ApplyTabStops(_rulers(11), Header)
         ReportPrinter.ApplyFormatting(Header, 1, 0)
-        ReportPrinter.Invoke(StringTable.GetString(893770), 0, StringTable.GetString(893770), 0, StringTable.GetString(362985), 0, StringTable.GetString(119935), 0, StringTable.GetString(892861), 0, StringTable.GetString(796544), 0, Header)
+        ReportPrinter.WriteRow(StringTable.GetString(893770), 0, StringTable.GetString(893770), 0, StringTable.GetString(362985), 0, StringTable.GetString(119935), 0, StringTable.GetString(892861), 0, StringTable.GetString(796544), 0, Header)
         ' Bandwidth appears in the column heading, and it is the same threshold the conclusions
         ' compare against.
-        ReportPrinter.Invoke(StringTable.GetString(348075), 0, StringTable.GetString(487539), 0, StringTable.GetString(947637), 0, StringTable.GetString(797856), 0, StringTable.GetString(799963), 0, StringTable.GetString(913744) & CStr(Bandwidth) & StringTable.GetString(233983), 0, Header)
+        ReportPrinter.WriteRow(StringTable.GetString(348075), 0, StringTable.GetString(487539), 0, StringTable.GetString(947637), 0, StringTable.GetString(797856), 0, StringTable.GetString(799963), 0, StringTable.GetString(913744) & CStr(Bandwidth) & StringTable.GetString(233983), 0, Header)
         ReportPrinter.ApplyFormatting(Header, 0, 0)
         If IsDirty Then
-            ' Cells run from index 1 to 6 to match the six arguments of Invoke; index 0 is never
+            ' Cells run from index 1 to 6 to match the six arguments of WriteRow; index 0 is never
             ' read.
             ReDim _rowValues(6)
             _rowValues(1) = StringTable.GetString(1338711)
@@ -52,7 +52,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
                 Caption = If(Z < Bandwidth, StringTable.GetString(199614), StringTable.GetString(199621))
                 _rowValues(6) = Caption
             End If
-            ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, Header)
+            ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, Header)
 
             ' ReDim clears every cell, so no value from the first row carries into the second.
             ReDim _rowValues(6)
@@ -67,12 +67,12 @@ Partial Friend NotInheritable Class BreakTableBuilder
                     Caption = If(ScaleX < Bandwidth, StringTable.GetString(199614), StringTable.GetString(199621))
                     _rowValues(6) = Caption
                 End If
-                ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, Header)
+                ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, Header)
             Else
                 ' In this branch, cells 2 to 6 are still Nothing, so only the extended label
                 ' prints in the row.
                 _rowValues(1) &= StringTable.GetString(193246)
-                ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, Header)
+                ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, Header)
                 ReportPrinter.WriteBlankLine(Header)
                 ReportPrinter.WriteCells(StringTable.GetString(1338754), 0, Header)
             End If

@@ -107,9 +107,9 @@ Namespace Reporting
 
             ReportPrinter.ApplyTabStops(_rulers(5), HeightKind)
             ' This header line has text only in its first column. The other eight are blank.
-            ReportPrinter.Invoke(StringTable.GetString(923135), 0, "", 0, "", 0, "", 0, "", 0, "", 0, "", 0, "", 0, "", 0, HeightKind)
-            ReportPrinter.Invoke(StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, StringTable.GetString(804620), 0, StringTable.GetString(202358), 0, StringTable.GetString(879584), 0, StringTable.GetString(804620), 0, StringTable.GetString(202358), 0, StringTable.GetString(879584), 0, StringTable.GetString(879595), 0, HeightKind)
-            ReportPrinter.Invoke(StringTable.GetString(879567), 0, StringTable.GetString(879567), 0, StringTable.GetString(623777), 0, StringTable.GetString(623777), 0, StringTable.GetString(623777), 0, StringTable.GetString(804509), 0, StringTable.GetString(804509), 0, StringTable.GetString(804509), 0, StringTable.GetString(808356), 0, HeightKind)
+            ReportPrinter.WriteRow(StringTable.GetString(923135), 0, "", 0, "", 0, "", 0, "", 0, "", 0, "", 0, "", 0, "", 0, HeightKind)
+            ReportPrinter.WriteRow(StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, StringTable.GetString(804620), 0, StringTable.GetString(202358), 0, StringTable.GetString(879584), 0, StringTable.GetString(804620), 0, StringTable.GetString(202358), 0, StringTable.GetString(879584), 0, StringTable.GetString(879595), 0, HeightKind)
+            ReportPrinter.WriteRow(StringTable.GetString(879567), 0, StringTable.GetString(879567), 0, StringTable.GetString(623777), 0, StringTable.GetString(623777), 0, StringTable.GetString(623777), 0, StringTable.GetString(804509), 0, StringTable.GetString(804509), 0, StringTable.GetString(804509), 0, StringTable.GetString(808356), 0, HeightKind)
             ReportPrinter.ApplyFormatting(HeightKind, 0, 0)
             ReportPrinter.ApplyTabStops(_rulers(8), HeightKind)
 
@@ -128,7 +128,7 @@ Namespace Reporting
             Payloads(8) = ValueFormatter.FormatValue(0, StringTable.GetString(907501))
             Payloads(9) = ValueFormatter.FormatValue(Shear, StringTable.GetString(894086))
 
-            ReportPrinter.Invoke(StringTable.GetString(553682), 0, StringTable.GetString(50054), 0, Payloads(3), PointCount, Payloads(4), PointCount, Payloads(5), PointCount, Payloads(6), PointCount, Payloads(7), PointCount, Payloads(8), PointCount, Payloads(9), PointCount, HeightKind)
+            ReportPrinter.WriteRow(StringTable.GetString(553682), 0, StringTable.GetString(50054), 0, Payloads(3), PointCount, Payloads(4), PointCount, Payloads(5), PointCount, Payloads(6), PointCount, Payloads(7), PointCount, Payloads(8), PointCount, Payloads(9), PointCount, HeightKind)
             ReportPrinter.WriteBlankLine(HeightKind)
             ReportPrinter.WriteBlankLine(HeightKind)
 

@@ -61,7 +61,7 @@ Namespace Reporting
                     Payloads(7) = ValueFormatter.FormatValue(100 * share, StringTable.GetString(907501))
                     Payloads(8) = ValueFormatter.FormatValue(100 * observed / count - 100 * share, StringTable.GetString(907501))
                     Payloads(9) = ValueFormatter.FormatValue(term, StringTable.GetString(894086))
-                    ReportPrinter.Invoke(Payloads(1), PointCount, Payloads(2), PointCount, Payloads(3), PointCount, Payloads(4), PointCount, Payloads(5), PointCount,
+                    ReportPrinter.WriteRow(Payloads(1), PointCount, Payloads(2), PointCount, Payloads(3), PointCount, Payloads(4), PointCount, Payloads(5), PointCount,
                         Payloads(6), PointCount, Payloads(7), PointCount, Payloads(8), PointCount, Payloads(9), PointCount, HeightKind)
                 End If
             Next cls

@@ -100,7 +100,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
         Call ReportPrinter.WriteCells(StringTable.GetString(921664), 0, HeightKind)
         Call ReportPrinter.WriteBlankLine(HeightKind)
         Call ReportPrinter.ApplyTabStops(_rulers(15), HeightKind)
-        Call ReportPrinter.Invoke("", 0, StringTable.GetString(921703), 0, StringTable.GetString(921708), 0, StringTable.GetString(921781), 0, "", 0, HeightKind)
+        Call ReportPrinter.WriteRow("", 0, StringTable.GetString(921703), 0, StringTable.GetString(921708), 0, StringTable.GetString(921781), 0, "", 0, HeightKind)
         Call ReportPrinter.WriteRow(StringTable.GetString(921578), 0, StringTable.GetString(340963), 0, StringTable.GetString(921852), 0, StringTable.GetString(921865), 0, StringTable.GetString(921878), 0, StringTable.GetString(921865), 0, StringTable.GetString(921878), 0, HeightKind)
         Call ReportPrinter.ApplyFormatting(HeightKind, 0, 0)
 
@@ -130,7 +130,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
         Call ReportPrinter.WriteRow(StringTable.GetString(921895), 0, Payloads(1), PointCount, Tags(1), PointCount, Tags(2), PointCount, Tags(3), PointCount, Tags(4), PointCount, Tags(5), PointCount, HeightKind)
         Call ReportPrinter.WriteBlankLine(HeightKind)
         Call ReportPrinter.ApplyFormatting(HeightKind, 1, 1)
-        Call ReportPrinter.Invoke("", 0, StringTable.GetString(921928), 0, StringTable.GetString(921708), 0, StringTable.GetString(921781), 0, "", 0, HeightKind)
+        Call ReportPrinter.WriteRow("", 0, StringTable.GetString(921928), 0, StringTable.GetString(921708), 0, StringTable.GetString(921781), 0, "", 0, HeightKind)
         Call ReportPrinter.WriteRow(StringTable.GetString(921578), 0, StringTable.GetString(340963), 0, StringTable.GetString(921933), 0, StringTable.GetString(921946), 0, StringTable.GetString(921959), 0, StringTable.GetString(921946), 0, StringTable.GetString(921959), 0, HeightKind)
         Call ReportPrinter.ApplyFormatting(HeightKind, 0, 0)
 
@@ -155,7 +155,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
         Call ReportPrinter.ApplyTabStops(_rulers(17), HeightKind)
         Call ReportPrinter.ApplyFormatting(HeightKind, 1, 1)
         Call ReportPrinter.WriteCells("", 0, StringTable.GetString(922009), 0, StringTable.GetString(921781), 0, "", 0, HeightKind)
-        Call ReportPrinter.Invoke(StringTable.GetString(921578), 0, StringTable.GetString(922098), 0, StringTable.GetString(922117), 0, StringTable.GetString(922136), 0, StringTable.GetString(922117), 0, StringTable.GetString(922136), 0, HeightKind)
+        Call ReportPrinter.WriteRow(StringTable.GetString(921578), 0, StringTable.GetString(922098), 0, StringTable.GetString(922117), 0, StringTable.GetString(922136), 0, StringTable.GetString(922117), 0, StringTable.GetString(922136), 0, HeightKind)
         Call ReportPrinter.ApplyFormatting(HeightKind, 0, 0)
 
         ' Combined counts and percentages outside the limits are shown only when both limits are
@@ -180,12 +180,12 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
             Tags(4) = StringTable.GetString(921632)
             Tags(5) = StringTable.GetString(921632)
         End If
-        Call ReportPrinter.Invoke(StringTable.GetString(922159), 0, Tags(1), PointCount, Tags(2), PointCount, Tags(3), PointCount, Tags(4), PointCount, Tags(5), PointCount, HeightKind)
+        Call ReportPrinter.WriteRow(StringTable.GetString(922159), 0, Tags(1), PointCount, Tags(2), PointCount, Tags(3), PointCount, Tags(4), PointCount, Tags(5), PointCount, HeightKind)
         Call ReportPrinter.WriteBlankLine(HeightKind)
 
         Call ReportPrinter.ApplyTabStops(_rulers(16), HeightKind)
         Call ReportPrinter.ApplyFormatting(HeightKind, 1, 1)
-        Call ReportPrinter.Invoke("", 0, StringTable.GetString(373436), 0, StringTable.GetString(922198), 0, StringTable.GetString(921781), 0, "", 0, HeightKind)
+        Call ReportPrinter.WriteRow("", 0, StringTable.GetString(373436), 0, StringTable.GetString(922198), 0, StringTable.GetString(921781), 0, "", 0, HeightKind)
         Call ReportPrinter.WriteRow(StringTable.GetString(921578), 0, StringTable.GetString(922291), 0, StringTable.GetString(922310), 0, StringTable.GetString(922333), 0, StringTable.GetString(922356), 0, StringTable.GetString(922333), 0, StringTable.GetString(922356), 0, HeightKind)
         Call ReportPrinter.ApplyFormatting(HeightKind, 0, 0)
 

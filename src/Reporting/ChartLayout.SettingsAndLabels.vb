@@ -219,9 +219,9 @@ Partial Friend NotInheritable Class ChartLayout
 		ReportPrinter.WriteSection(Names(8), Names(8), 0, HeSettings)
 		ReportPrinter.AddSectionEntry(82, 8, Limit, Sections)
 		ReportPrinter.ApplyFormatting(HeSettings, 1, 0)
-		ReportPrinter.Invoke(Names(20), 0, "", 0, Names(30), 0, Names(29), 0, Names(22), 0, HeSettings)
+		ReportPrinter.WriteRow(Names(20), 0, "", 0, Names(30), 0, Names(29), 0, Names(22), 0, HeSettings)
 		ReportPrinter.ApplyFormatting(HeSettings, 1, 1)
-		ReportPrinter.Invoke(Names(30), 0, Names(21), 0, Names(45), 0, Names(30), 0, Names(26), 0, HeSettings)
+		ReportPrinter.WriteRow(Names(30), 0, Names(21), 0, Names(45), 0, Names(30), 0, Names(26), 0, HeSettings)
 		' Tab stops are applied again after the two heading lines.
 		ReportPrinter.ApplyTabStops(_rulers(4), HeSettings)
 		ReportPrinter.ApplyFormatting(HeSettings, 0, 0)

@@ -47,7 +47,7 @@ Namespace Reporting
                     End If
                     Records(2) = SizeByFactor(_rowIndex)
                     Records(4) = Headers(_rowIndex)
-                    ReportPrinter.Invoke(Records(1), 0, Records(2), 0, Records(5), 0, Records(3), 0, Records(4), 0, HeSettings)
+                    ReportPrinter.WriteRow(Records(1), 0, Records(2), 0, Records(5), 0, Records(3), 0, Records(4), 0, HeSettings)
                     ' Level counts rows in the current page block. It restarts after PageLimit
                     ' rows or at the last row, so the next printed row configures the ruler again.
                     If Level = ReportSettings.PageLayout.PageLimit Or _rowIndex = Repeats Then

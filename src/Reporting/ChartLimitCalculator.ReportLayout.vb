@@ -137,8 +137,8 @@ Namespace Reporting
 								Else
 									_title = StringTable.GetString(352839)
 								End If
-								ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(83639), 0, "", 0, _heType)
-								ReportPrinter.Invoke(StringTable.GetString(83639), 0, StringTable.GetString(204463), 0, _title, 0, StringTable.GetString(141346), 0, StringTable.GetString(879240), 0, _heType)
+								ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(83639), 0, "", 0, _heType)
+								ReportPrinter.WriteRow(StringTable.GetString(83639), 0, StringTable.GetString(204463), 0, _title, 0, StringTable.GetString(141346), 0, StringTable.GetString(879240), 0, _heType)
 								ReportPrinter.ApplyFormatting(_heType, 0, 0)
 							End If
 							_copyCount = _copyCount + 1
@@ -158,7 +158,7 @@ Namespace Reporting
 							Else
 								_cellValues(5) = ""
 							End If
-							ReportPrinter.Invoke(_cellValues(1), 0, _
+							ReportPrinter.WriteRow(_cellValues(1), 0, _
 							                     _cellValues(2), _decimals, _
 							                     _cellValues(3), _decimals, _
 							                     _cellValues(4), 0, _

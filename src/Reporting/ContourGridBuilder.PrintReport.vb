@@ -129,8 +129,8 @@ Partial Friend NotInheritable Class ContourGridBuilder
             Case 1 : ReportPrinter.WriteCells("", 0, StringTable.GetString(2626), 0, HeSeriesData)
             Case 2 : ReportPrinter.WriteCells("", 0, StringTable.GetString(2626), 0, StringTable.GetString(2606), 0, HeSeriesData)
             Case 3 : ReportPrinter.WriteCells("", 0, StringTable.GetString(2626), 0, StringTable.GetString(2606), 0, StringTable.GetString(2586), 0, HeSeriesData)
-            Case 4 : ReportPrinter.Invoke("", 0, StringTable.GetString(2626), 0, StringTable.GetString(2606), 0, StringTable.GetString(2586), 0, StringTable.GetString(2549), 0, HeSeriesData)
-            Case 5 : ReportPrinter.Invoke("", 0, StringTable.GetString(2626), 0, StringTable.GetString(2606), 0, StringTable.GetString(2586), 0, StringTable.GetString(2549), 0, StringTable.GetString(473779), 0, HeSeriesData)
+            Case 4 : ReportPrinter.WriteRow("", 0, StringTable.GetString(2626), 0, StringTable.GetString(2606), 0, StringTable.GetString(2586), 0, StringTable.GetString(2549), 0, HeSeriesData)
+            Case 5 : ReportPrinter.WriteRow("", 0, StringTable.GetString(2626), 0, StringTable.GetString(2606), 0, StringTable.GetString(2586), 0, StringTable.GetString(2549), 0, StringTable.GetString(473779), 0, HeSeriesData)
             Case Else : ReportPrinter.WriteRow("", 0, StringTable.GetString(2626), 0, StringTable.GetString(2606), 0, StringTable.GetString(2586), 0, StringTable.GetString(2549), 0, StringTable.GetString(473779), 0, StringTable.GetString(352827), 0, HeSeriesData)
         End Select
         Num2 = 0 : Num1 = 0

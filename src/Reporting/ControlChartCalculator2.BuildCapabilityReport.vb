@@ -61,12 +61,12 @@ Partial Friend NotInheritable Class ControlChartCalculator2
         ReportPrinter.ApplyTabStops(_rulers(5), _heightData)
         _heightData.Underline = 0
 
-        ReportPrinter.Invoke(_captions(7), 0, _captions(8), 0, _captions(105), 0, _captions(107), 0, _captions(106), 0, _captions(105), 0, _captions(107), 0, _
+        ReportPrinter.WriteRow(_captions(7), 0, _captions(8), 0, _captions(105), 0, _captions(107), 0, _captions(106), 0, _captions(105), 0, _captions(107), 0, _
             _captions(106), 0, _captions(109), 0, _heightData)
         ' The second header row is underlined, and this closes the two-line header above the table
         ' body.
         _heightData.Underline = -1
-        ReportPrinter.Invoke(_captions(104), 0, _captions(104), 0, _captions(38), 0, _captions(38), 0, _captions(38), 0, _captions(108), 0, _captions(108), _
+        ReportPrinter.WriteRow(_captions(104), 0, _captions(104), 0, _captions(38), 0, _captions(38), 0, _captions(38), 0, _captions(108), 0, _captions(108), _
             0, _captions(108), 0, _captions(115), 0, _heightData)
         ReportPrinter.ApplyFormatting(_heightData, 0, 0)
         ReportPrinter.ApplyTabStops(_rulers(8), _heightData)
@@ -160,7 +160,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                 _totalLength = 100.0 * _chartParams.Freq(_currentSubgroup, _blockIndex) / _chartParams.capcount(_currentSubgroup) - 100.0 * _lowerLimit
                 _cellValues(8) = ValueFormatter.FormatValue(_totalLength, StringTable.GetString(907501))
                 _cellValues(9) = ValueFormatter.FormatValue(_flangeWidth, StringTable.GetString(894086))
-                ReportPrinter.Invoke(_cellValues(1), _iterationLimit, _cellValues(2), _iterationLimit, _cellValues(3), _iterationLimit, _cellValues(4), _iterationLimit, _cellValues(5), _iterationLimit, _cellValues(6), _iterationLimit, _cellValues(7), _iterationLimit, _cellValues(8), _iterationLimit, _cellValues(9), _iterationLimit, _heightData)
+                ReportPrinter.WriteRow(_cellValues(1), _iterationLimit, _cellValues(2), _iterationLimit, _cellValues(3), _iterationLimit, _cellValues(4), _iterationLimit, _cellValues(5), _iterationLimit, _cellValues(6), _iterationLimit, _cellValues(7), _iterationLimit, _cellValues(8), _iterationLimit, _cellValues(9), _iterationLimit, _heightData)
             Next
         Else
             _webThickness = 0
@@ -178,7 +178,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
         _cellValues(7) = ValueFormatter.FormatValue(100, StringTable.GetString(907501))
         _cellValues(8) = ValueFormatter.FormatValue(0, StringTable.GetString(907501))
         _cellValues(9) = ValueFormatter.FormatValue(_webThickness, StringTable.GetString(894086))
-        ReportPrinter.Invoke(_captions(48), 0, StringTable.GetString(50054), 0, _cellValues(3), _iterationLimit, _cellValues(4), _iterationLimit, _cellValues(5), _iterationLimit, _cellValues(6), _iterationLimit, _cellValues(7), _iterationLimit, _cellValues(8), _iterationLimit, _cellValues(9), _iterationLimit, _heightData)
+        ReportPrinter.WriteRow(_captions(48), 0, StringTable.GetString(50054), 0, _cellValues(3), _iterationLimit, _cellValues(4), _iterationLimit, _cellValues(5), _iterationLimit, _cellValues(6), _iterationLimit, _cellValues(7), _iterationLimit, _cellValues(8), _iterationLimit, _cellValues(9), _iterationLimit, _heightData)
         ReportPrinter.WriteBlankLine(_heightData)
 
         ' Degrees of freedom are the pooled cells minus one. One more is removed when FixedMeanInt

@@ -42,8 +42,8 @@ Partial Module ControlChartRules
                   he.FirstSectionTitle = 1
                   ReportPrinter.WriteSection(title, title, 0, he)
                   ReportPrinter.ApplyTabStops(rulers(4), he)
-                  ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(83639), 0, "", 0, he)
-                  ReportPrinter.Invoke(StringTable.GetString(83639), 0, StringTable.GetString(204463), 0, spread, 0, StringTable.GetString(141346), 0, StringTable.GetString(879240), 0, he)
+                  ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(83639), 0, "", 0, he)
+                  ReportPrinter.WriteRow(StringTable.GetString(83639), 0, StringTable.GetString(204463), 0, spread, 0, StringTable.GetString(141346), 0, StringTable.GetString(879240), 0, he)
                   ReportPrinter.ApplyFormatting(he, 0, 0)
                End If
                written += 1
@@ -53,7 +53,7 @@ Partial Module ControlChartRules
                cells(4) = names(point)
                If xbars(point).Xruns <> 0 Then
                   cells(5) = StringTable.GetString(988800) & labels(10 + Math.Abs(xbars(point).Xruns))
-                  ReportPrinter.Invoke(cells(1), 0, cells(2), decimals, cells(3), decimals, cells(4), 0, cells(5), 0, he)
+                  ReportPrinter.WriteRow(cells(1), 0, cells(2), decimals, cells(3), decimals, cells(4), 0, cells(5), 0, he)
                End If
             End If
             If written = ReportSettings.PageLayout.PageLimit Or point = parms.obscount Then
@@ -81,13 +81,13 @@ Partial Module ControlChartRules
       he.FirstSectionTitle = 1
       ReportPrinter.WriteSection(title, title, 0, he)
       ReportPrinter.ApplyTabStops(rulers(4), he)
-      ReportPrinter.Invoke(StringTable.GetString(83639), 0, Choose(parms.ChartType + 1, "p", "np", "c", "u"), 0, "LCL", 0, "UCL", 0, StringTable.GetString(141346), 0, he)
+      ReportPrinter.WriteRow(StringTable.GetString(83639), 0, Choose(parms.ChartType + 1, "p", "np", "c", "u"), 0, "LCL", 0, "UCL", 0, StringTable.GetString(141346), 0, he)
       ReportPrinter.ApplyFormatting(he, 0, 0)
       If parms.PrimaryFlag <> 0 Then
          For point As Integer = 1 To parms.obscount
             If segment = Math.Abs(xbars(point).Segment) AndAlso (xbars(point).SSTotal > xbars(point).XPriLimits.Upper Or xbars(point).SSTotal < xbars(point).XPriLimits.Lower) Then
                written += 1
-               ReportPrinter.Invoke(xbars(point).Row, 0, xbars(point).SSTotal, decimals, xbars(point).XPriLimits.Lower, decimals, xbars(point).XPriLimits.Upper, decimals, names(point), 0, he)
+               ReportPrinter.WriteRow(xbars(point).Row, 0, xbars(point).SSTotal, decimals, xbars(point).XPriLimits.Lower, decimals, xbars(point).XPriLimits.Upper, decimals, names(point), 0, he)
             End If
          Next point
       End If

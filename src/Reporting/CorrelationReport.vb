@@ -705,8 +705,8 @@ FatalError:
                         ReportPrinter.ApplyFormatting(he, 1, 1)
                         ReportPrinter.WriteSectionTitle(Title(29) & StringTable.GetString(50054) & itemLabels(loopIndex), 0, he)
                         ReportPrinter.ApplyTabStops(rulers(7), he)
-                        ReportPrinter.Invoke("", 0, "", 0, Title(33), 0, Title(34), 0, Title(32), 0, he)
-                        ReportPrinter.Invoke(Title(30), 0, Title(31), 0, Title(32), 0, Title(32), 0, Title(35), 0, he)
+                        ReportPrinter.WriteRow("", 0, "", 0, Title(33), 0, Title(34), 0, Title(32), 0, he)
+                        ReportPrinter.WriteRow(Title(30), 0, Title(31), 0, Title(32), 0, Title(32), 0, Title(35), 0, he)
                         ReportPrinter.ApplyFormatting(he, 0, 0)
                         needHeader = 0
                     End If
@@ -730,7 +730,7 @@ FatalError:
                     Else
                         cellValues(5) = StringTable.GetString(233995)
                     End If
-                    ReportPrinter.Invoke(cellValues(1), 0, cellValues(2), decimalFormat, cellValues(3), decimalFormat, cellValues(4), decimalFormat, cellValues(5), 0, he)
+                    ReportPrinter.WriteRow(cellValues(1), 0, cellValues(2), decimalFormat, cellValues(3), decimalFormat, cellValues(4), decimalFormat, cellValues(5), 0, he)
                     If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit Then
                         needHeader = 1
                     End If

@@ -151,19 +151,19 @@ Partial Friend NotInheritable Class CoxReportBuilder
                         ' The extra heading row appears only when ExtraHeader is exactly 1.
                         If _analysis.ExtraHeader = 1 Then
                             ReportPrinter.ApplyFormatting(_document, 1, 0)
-                            ReportPrinter.Invoke("", 0, StringTable.GetString(959005), 0 _
+                            ReportPrinter.WriteRow("", 0, StringTable.GetString(959005), 0 _
                                                  , StringTable.GetString(959005), 0, "", 0 _
                                                  , StringTable.GetString(959005), 0, _document)
                             ReportPrinter.ApplyFormatting(_document, 1, 1)
                         End If
 
-                        ReportPrinter.Invoke("", 0, StringTable.GetString(632602), 0 _
+                        ReportPrinter.WriteRow("", 0, StringTable.GetString(632602), 0 _
                                              , StringTable.GetString(632602), 0, "", 0 _
                                              , StringTable.GetString(632602), 0, _document)
-                        ReportPrinter.Invoke("", 0, StringTable.GetString(802546), 0 _
+                        ReportPrinter.WriteRow("", 0, StringTable.GetString(802546), 0 _
                                              , StringTable.GetString(802546), 0, "", 0 _
                                              , StringTable.GetString(912726), 0, _document)
-                        ReportPrinter.Invoke(StringTable.GetString(423290), 0, StringTable.GetString(215447), 0 _
+                        ReportPrinter.WriteRow(StringTable.GetString(423290), 0, StringTable.GetString(215447), 0 _
                                              , StringTable.GetString(912726), 0, StringTable.GetString(576102), 0 _
                                              , StringTable.GetString(942393), 0, _document)
                         ReportPrinter.ApplyFormatting(_document, 0, 0)
@@ -183,7 +183,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
                         _cellValues(5) = ValueFormatter.FormatValue(1 - .Alpha, _labels(5))
                     End If
 
-                    ReportPrinter.Invoke(_cellValues(1), _columnGap _
+                    ReportPrinter.WriteRow(_cellValues(1), _columnGap _
                                        , _cellValues(2), _columnGap _
                                        , _cellValues(3), _columnGap _
                                        , _cellValues(4), _columnGap _

@@ -24,8 +24,8 @@ Namespace Reporting
 					ReportPrinter.WriteSectionTitle(StringTable.GetString(865220), 0, _document)
 					ReportPrinter.ApplyTabStops(_rulers(8), _document)
 
-					ReportPrinter.Invoke(StringTable.GetString(840588), 0, StringTable.GetString(840588), 0, StringTable.GetString(843027), 0, StringTable.GetString(647241), 0, StringTable.GetString(647241), 0, _document)
-					ReportPrinter.Invoke(StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, StringTable.GetString(843034), 0, StringTable.GetString(340963), 0, StringTable.GetString(247822), 0, _document)
+					ReportPrinter.WriteRow(StringTable.GetString(840588), 0, StringTable.GetString(840588), 0, StringTable.GetString(843027), 0, StringTable.GetString(647241), 0, StringTable.GetString(647241), 0, _document)
+					ReportPrinter.WriteRow(StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, StringTable.GetString(843034), 0, StringTable.GetString(340963), 0, StringTable.GetString(247822), 0, _document)
 
 					ReportPrinter.ApplyFormatting(_document, 0, 0)
 				End If
@@ -61,7 +61,7 @@ Namespace Reporting
 				_cellValues(5) = ValueFormatter.FormatValue(_adjustedValue - _previousValue, _labels(13))
 				_previousValue = _adjustedValue
 
-				ReportPrinter.Invoke(_cellValues(1), 0, _cellValues(2), _columnGap, _cellValues(3), _columnGap, _cellValues(4), _columnGap, _cellValues(5), _columnGap, _document)
+				ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), _columnGap, _cellValues(3), _columnGap, _cellValues(4), _columnGap, _cellValues(5), _columnGap, _document)
 
 				' Resetting _lineCount makes the next row reprint the title block and column
 				' headers.

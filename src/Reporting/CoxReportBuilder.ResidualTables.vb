@@ -83,18 +83,18 @@ Partial Friend NotInheritable Class CoxReportBuilder
                 ' ----------------------------------------------
                 ' Heading
                 ' ----------------------------------------------
-                ReportPrinter.Invoke("", 0, "", 0, StringTable.GetString(958769), 0, "", 0, "", 0, "", 0, _document)
+                ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(958769), 0, "", 0, "", 0, "", 0, _document)
                 ' The three heading rows use the same six slots as the detail line. The residual
                 ' labels sit over slots 3 and 5, and slots 4 and 6 hold the bars.
-                ReportPrinter.Invoke("", 0, "", 0, StringTable.GetString(958778), 0, "", 0, StringTable.GetString(958778), 0, "", 0, _document)
-                ReportPrinter.Invoke(StringTable.GetString(553675), 0, _analysis.TimeVariableName, 0, StringTable.GetString(57007), 0, "", 0, StringTable.GetString(57007), 0, "", 0, _document)
+                ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(958778), 0, "", 0, StringTable.GetString(958778), 0, "", 0, _document)
+                ReportPrinter.WriteRow(StringTable.GetString(553675), 0, _analysis.TimeVariableName, 0, StringTable.GetString(57007), 0, "", 0, StringTable.GetString(57007), 0, "", 0, _document)
 
                 ReportPrinter.ApplyFormatting(_document, 0, 0)
             End If
             ' ----------------------------------------------
             ' Detail Line
             ' ----------------------------------------------
-            ReportPrinter.Invoke(_cellValues(1), _columnGap, _cellValues(2), 0, _cellValues(3), 0, _cellValues(4), _columnGap, _cellValues(5), _columnGap, _cellValues(6), _columnGap, _document)
+            ReportPrinter.WriteRow(_cellValues(1), _columnGap, _cellValues(2), 0, _cellValues(3), 0, _cellValues(4), _columnGap, _cellValues(5), _columnGap, _cellValues(6), _columnGap, _document)
 
 
             ' _lineCount stays 0 only for the first row, so the heading block is written once.

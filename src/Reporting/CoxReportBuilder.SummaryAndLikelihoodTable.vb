@@ -97,11 +97,11 @@ Partial Friend NotInheritable Class CoxReportBuilder
                 ReportPrinter.WriteSectionTitle(StringTable.GetString(866320), 0, _document)
 
                 ReportPrinter.ApplyFormatting(_document, 1, 1)
-                ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(959378), 0, "", 0, "", 0, _document)
-                ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(959395), 0, "", 0, "", 0, _document)
-                ReportPrinter.Invoke(StringTable.GetString(950907), 0, "", 0, StringTable.GetString(950943), 0, StringTable.GetString(950567), 0, StringTable.GetString(799954), 0, "", 0, _document)
+                ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(959378), 0, "", 0, "", 0, _document)
+                ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(959395), 0, "", 0, "", 0, _document)
+                ReportPrinter.WriteRow(StringTable.GetString(950907), 0, "", 0, StringTable.GetString(950943), 0, StringTable.GetString(950567), 0, StringTable.GetString(799954), 0, "", 0, _document)
 
-                ReportPrinter.Invoke(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(843034), 0, _
+                ReportPrinter.WriteRow(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(843034), 0, _
                  StringTable.GetString(959416), 0, StringTable.GetString(799963), 0, "", 0, _document)
                 Call ReportPrinter.ApplyFormatting(_document, 0, 0)
             End If
@@ -146,9 +146,9 @@ Partial Friend NotInheritable Class CoxReportBuilder
             ' next line under a blank first cell. _lineCount still counts this as one row.
             If Len(_cellValues(1)) > _analysis.MaxLabelLength Then
                 ReportPrinter.WriteCells(_cellValues(1), 0, _document)
-                ReportPrinter.Invoke("", 0, _cellValues(2), 0, _cellValues(3), _columnGap, _cellValues(4), _columnGap, _cellValues(5), _columnGap, _cellValues(6), _columnGap, _document)
+                ReportPrinter.WriteRow("", 0, _cellValues(2), 0, _cellValues(3), _columnGap, _cellValues(4), _columnGap, _cellValues(5), _columnGap, _cellValues(6), _columnGap, _document)
             Else
-                ReportPrinter.Invoke(_cellValues(1), 0, _cellValues(2), _columnGap, _cellValues(3), _columnGap, _cellValues(4), _columnGap, _cellValues(5), _columnGap, _cellValues(6), _columnGap, _document)
+                ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), _columnGap, _cellValues(3), _columnGap, _cellValues(4), _columnGap, _cellValues(5), _columnGap, _cellValues(6), _columnGap, _document)
             End If
             ' Resetting the count makes the next pass reprint the headings. The reset is skipped
             ' from the last term onward, so the closing full-model row never starts a page by

@@ -24,9 +24,9 @@ Partial Friend NotInheritable Class CoxReportBuilder
                 ReportPrinter.ApplyFormatting(_document, 1, 1)
                 ReportPrinter.WriteSectionTitle(StringTable.GetString(866377), 0, _document)
                 ReportPrinter.ApplyFormatting(_document, 1, 1)
-                ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(647241), 0, StringTable.GetString(959441), 0, "", 0, _document)
-                ReportPrinter.Invoke(StringTable.GetString(950907), 0, "", 0, StringTable.GetString(843027), 0, StringTable.GetString(959460), 0, StringTable.GetString(959395), 0, "", 0, _document)
-                ReportPrinter.Invoke(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(843034), 0, StringTable.GetString(950907), 0, StringTable.GetString(647241), 0, "", 0, _document)
+                ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(647241), 0, StringTable.GetString(959441), 0, "", 0, _document)
+                ReportPrinter.WriteRow(StringTable.GetString(950907), 0, "", 0, StringTable.GetString(843027), 0, StringTable.GetString(959460), 0, StringTable.GetString(959395), 0, "", 0, _document)
+                ReportPrinter.WriteRow(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(843034), 0, StringTable.GetString(950907), 0, StringTable.GetString(647241), 0, "", 0, _document)
                 ReportPrinter.ApplyFormatting(_document, 0, 0)
 			End If
 			
@@ -73,9 +73,9 @@ Partial Friend NotInheritable Class CoxReportBuilder
 			' next line with an empty first cell.
 			If Len(_cellValues(1)) > _analysis.MaxNameLength Then
 				ReportPrinter.WriteCells((_cellValues(1)), 0, _document)
-                ReportPrinter.Invoke("", 0, (_cellValues(2)), 0, (_cellValues(3)), _columnGap, (_cellValues(4)), _columnGap, (_cellValues(5)), _columnGap, (_cellValues(6)), _columnGap, _document)
+                ReportPrinter.WriteRow("", 0, (_cellValues(2)), 0, (_cellValues(3)), _columnGap, (_cellValues(4)), _columnGap, (_cellValues(5)), _columnGap, (_cellValues(6)), _columnGap, _document)
 			Else
-				ReportPrinter.Invoke((_cellValues(1)), 0, (_cellValues(2)), _columnGap, (_cellValues(3)), _columnGap, (_cellValues(4)), _columnGap, (_cellValues(5)), _columnGap, (_cellValues(6)), _columnGap, _document)
+				ReportPrinter.WriteRow((_cellValues(1)), 0, (_cellValues(2)), _columnGap, (_cellValues(3)), _columnGap, (_cellValues(4)), _columnGap, (_cellValues(5)), _columnGap, (_cellValues(6)), _columnGap, _document)
 			End If
 			
 			' Headings are reprinted only while at least two rows remain, so the last two rows

@@ -34,7 +34,7 @@ Partial Friend NotInheritable Class CurveFitter
                 ' With an Alpha of 0.05 this formats 95 with PctFormat before the suffix is
                 ' appended.
                 ConfidenceLabel = ValueFormatter.FormatValue(100 * (1 - FitSettings.FPT.Alpha), PctFormat) & StringTable.GetString(29085)
-                ReportPrinter.Invoke(StringTable.GetString(553675), 0, "", 0, "", 0, StringTable.GetString(568862), 0, StringTable.GetString(416322) & ConfidenceLabel, 0, StringTable.GetString(416393) & ConfidenceLabel, 0, TableFormat)
+                ReportPrinter.WriteRow(StringTable.GetString(553675), 0, "", 0, "", 0, StringTable.GetString(568862), 0, StringTable.GetString(416322) & ConfidenceLabel, 0, StringTable.GetString(416393) & ConfidenceLabel, 0, TableFormat)
                 ReportPrinter.WriteRow(StringTable.GetString(808514), 0, ReportSettings.Columns(TrendCode), 0, ReportSettings.Columns(SelectedIndex), 0, StringTable.GetString(340963), 0, StringTable.GetString(906158), 0, StringTable.GetString(906158), 0, StringTable.GetString(57007), 0, TableFormat)
                 ReportPrinter.ApplyFormatting(TableFormat, 0, 0)
             End If
@@ -88,8 +88,8 @@ Partial Friend NotInheritable Class CurveFitter
                 ReportPrinter.ApplyTabStops(RulerTypes(2), TableFormat)
                 ReportPrinter.ApplyFormatting(TableFormat, 1, 1)
                 ConfidenceLabel = ValueFormatter.FormatValue(100 * (1 - FitSettings.FPT.Alpha), PctFormat) & StringTable.GetString(29085)
-                ReportPrinter.Invoke(StringTable.GetString(553675), 0, StringTable.GetString(914129), 0, StringTable.GetString(568862), 0, StringTable.GetString(416322) & ConfidenceLabel, 0, StringTable.GetString(416393) & ConfidenceLabel, 0, TableFormat)
-                ReportPrinter.Invoke(StringTable.GetString(808514), 0, ReportSettings.Columns(TrendCode), 0, StringTable.GetString(1073848), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, TableFormat)
+                ReportPrinter.WriteRow(StringTable.GetString(553675), 0, StringTable.GetString(914129), 0, StringTable.GetString(568862), 0, StringTable.GetString(416322) & ConfidenceLabel, 0, StringTable.GetString(416393) & ConfidenceLabel, 0, TableFormat)
+                ReportPrinter.WriteRow(StringTable.GetString(808514), 0, ReportSettings.Columns(TrendCode), 0, StringTable.GetString(1073848), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, TableFormat)
                 ReportPrinter.ApplyFormatting(TableFormat, 0, 0)
             End If
             ' The four values formatted below are read only after this call for the current index.
@@ -100,7 +100,7 @@ Partial Friend NotInheritable Class CurveFitter
             sList(3) = ValueFormatter.FormatValue(AmpBuffer, NumberFormat)
             sList(4) = ValueFormatter.FormatValue(CoordX, NumberFormat)
             sList(5) = ValueFormatter.FormatValue(DataMean, NumberFormat)
-            ReportPrinter.Invoke(sList(1), 0, sList(2), PrintMode, sList(3), PrintMode, sList(4), PrintMode, sList(5), PrintMode, TableFormat)
+            ReportPrinter.WriteRow(sList(1), 0, sList(2), PrintMode, sList(3), PrintMode, sList(4), PrintMode, sList(5), PrintMode, TableFormat)
             If (ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit) Then
                 HeaderFlag = 0
             End If

@@ -93,9 +93,9 @@ Partial Friend NotInheritable Class CurveFitter
         lowerLabel = StringTable.GetString(416393) & ValueFormatter.FormatValue(100.0 * (1.0 - FitSettings.FPT.Alpha), PctFormat) & StringTable.GetString(29085)
         upperLabel = StringTable.GetString(416322) & ValueFormatter.FormatValue(100.0 * (1.0 - FitSettings.FPT.Alpha), PctFormat) & StringTable.GetString(29085)
 
-        ReportPrinter.Invoke(StringTable.GetString(556896), 0, StringTable.GetString(892831), 0, StringTable.GetString(892831), 0, StringTable.GetString(553478), 0, StringTable.GetString(1074017), 0, StringTable.GetString(1074040), 0, TableFormat)
-        ReportPrinter.Invoke(StringTable.GetString(1074063), 0, StringTable.GetString(892831), 0, StringTable.GetString(892831), 0, StringTable.GetString(553478), 0, StringTable.GetString(1074076), 0, StringTable.GetString(1074076), 0, TableFormat)
-        ReportPrinter.Invoke(StringTable.GetString(939282), 0, StringTable.GetString(569377), 0, StringTable.GetString(1074099), 0, StringTable.GetString(1074118), 0, StringTable.GetString(821983), 0, StringTable.GetString(821983), 0, TableFormat)
+        ReportPrinter.WriteRow(StringTable.GetString(556896), 0, StringTable.GetString(892831), 0, StringTable.GetString(892831), 0, StringTable.GetString(553478), 0, StringTable.GetString(1074017), 0, StringTable.GetString(1074040), 0, TableFormat)
+        ReportPrinter.WriteRow(StringTable.GetString(1074063), 0, StringTable.GetString(892831), 0, StringTable.GetString(892831), 0, StringTable.GetString(553478), 0, StringTable.GetString(1074076), 0, StringTable.GetString(1074076), 0, TableFormat)
+        ReportPrinter.WriteRow(StringTable.GetString(939282), 0, StringTable.GetString(569377), 0, StringTable.GetString(1074099), 0, StringTable.GetString(1074118), 0, StringTable.GetString(821983), 0, StringTable.GetString(821983), 0, TableFormat)
         ReportPrinter.ApplyFormatting(TableFormat, 0, 0)
 
         ' Wave coefficients follow the leading terms in Beta, starting one slot later when a trend
@@ -123,7 +123,7 @@ Partial Friend NotInheritable Class CurveFitter
                 ' The argument order sets the phase convention; 3 and 4 give Atan2(-3, 4) of about
                 ' -0.6435, and results lie in (-π, π].
                 phase = Math.Atan2(-coefA, coefB)
-                ReportPrinter.Invoke(ValueFormatter.FormatValue(wave, WaveLabel), PrintMode, ValueFormatter.FormatValue(frequency, PhaseLabel), PrintMode, ValueFormatter.FormatValue(amplitude, FormatHigh), PrintMode, ValueFormatter.FormatValue(phase, FormatHigh), PrintMode, ValueFormatter.FormatValue(coefA, FormatHigh), PrintMode, ValueFormatter.FormatValue(coefB, FormatHigh), PrintMode, TableFormat)
+                ReportPrinter.WriteRow(ValueFormatter.FormatValue(wave, WaveLabel), PrintMode, ValueFormatter.FormatValue(frequency, PhaseLabel), PrintMode, ValueFormatter.FormatValue(amplitude, FormatHigh), PrintMode, ValueFormatter.FormatValue(phase, FormatHigh), PrintMode, ValueFormatter.FormatValue(coefA, FormatHigh), PrintMode, ValueFormatter.FormatValue(coefB, FormatHigh), PrintMode, TableFormat)
 
             End If
         Next waveIndex

@@ -30,7 +30,7 @@ Namespace Reporting
                     ' Confidence percentage for the limit columns. For example, Alpha 0.05 gives
                     ' 100 * 0.95 = 95 before formatting.
                     TitleText = Format(100.0# * (1.0# - FitType.FPT.Alpha), StringTable.GetString(896481)) + StringTable.GetString(29085)
-                    ReportPrinter.Invoke(Messages(27), 0, "", 0, "", 0, Messages(26), 0, (Messages(29) + StringTable.GetString(50054) + TitleText), 0, (Messages(35) + StringTable.GetString(50054) + TitleText), 0, Report)
+                    ReportPrinter.WriteRow(Messages(27), 0, "", 0, "", 0, Messages(26), 0, (Messages(29) + StringTable.GetString(50054) + TitleText), 0, (Messages(35) + StringTable.GetString(50054) + TitleText), 0, Report)
                     ReportPrinter.WriteRow(Messages(28), 0, Columns(ParamLow), 0, Columns(LabelIndex), 0, Messages(34), 0, Messages(34), 0, Messages(34), 0, Messages(33), 0, Report)
                     ReportPrinter.ApplyFormatting(Report, 0, 0)
                 End If

@@ -34,13 +34,13 @@ Partial Friend NotInheritable Class DemingRegressionReport
 
         ReportPrinter.ApplyFormatting(Document, 1, 0)
         '-------------------------------------------------------------------------------------
-        ReportPrinter.Invoke(StringTable.GetString(50054), 0, StringTable.GetString(340985), 0, StringTable.GetString(1000865), 0, StringTable.GetString(340985), 0, StringTable.GetString(340985), 0, Document)
+        ReportPrinter.WriteRow(StringTable.GetString(50054), 0, StringTable.GetString(340985), 0, StringTable.GetString(1000865), 0, StringTable.GetString(340985), 0, StringTable.GetString(340985), 0, Document)
         ' Alpha_CI is a fraction, and 100 * (1 - Alpha_CI) turns it into the percent level. For
         ' example, 0.05 gives 95. The & operator turns the Double into text in the current
         ' culture's default format.
-        ReportPrinter.Invoke(StringTable.GetString(50054), 0, StringTable.GetString(340985), 0, StringTable.GetString(914646), 0, StringTable.GetString(416322) & 100.0# * (1 - Regression.Alpha_CI) & StringTable.GetString(29085), 0, StringTable.GetString(416393) & 100.0# * (1 - Regression.Alpha_CI) & StringTable.GetString(29085), 0, Document)
-        ReportPrinter.Invoke(StringTable.GetString(50054), 0, StringTable.GetString(644428), 0, StringTable.GetString(1000886), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, Document)
-        ReportPrinter.Invoke(StringTable.GetString(352848), 0, StringTable.GetString(1000842), 0, StringTable.GetString(1000907), 0, StringTable.GetString(1000928), 0, StringTable.GetString(1000928), 0, Document)
+        ReportPrinter.WriteRow(StringTable.GetString(50054), 0, StringTable.GetString(340985), 0, StringTable.GetString(914646), 0, StringTable.GetString(416322) & 100.0# * (1 - Regression.Alpha_CI) & StringTable.GetString(29085), 0, StringTable.GetString(416393) & 100.0# * (1 - Regression.Alpha_CI) & StringTable.GetString(29085), 0, Document)
+        ReportPrinter.WriteRow(StringTable.GetString(50054), 0, StringTable.GetString(644428), 0, StringTable.GetString(1000886), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, Document)
+        ReportPrinter.WriteRow(StringTable.GetString(352848), 0, StringTable.GetString(1000842), 0, StringTable.GetString(1000907), 0, StringTable.GetString(1000928), 0, StringTable.GetString(1000928), 0, Document)
 
         ReportPrinter.ApplyFormatting(Document, 0, 0)
 

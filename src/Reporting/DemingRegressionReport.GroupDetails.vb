@@ -55,7 +55,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
 				RowValues(4) = ValueFormatter.FormatValue(.YPredSE_Data(RowCnt), DecimalFormat.SD)
 				RowValues(5) = ValueFormatter.FormatValue(.YPredLCL_Data(RowCnt), DecimalFormat.Predicted)
 				RowValues(6) = ValueFormatter.FormatValue(.YPredUCL_Data(RowCnt), DecimalFormat.Predicted)
-				ReportPrinter.Invoke(RowValues(1), 0, RowValues(2), 0, RowValues(3), 0, RowValues(4), 0, RowValues(5), 0, RowValues(6), 0, Document)
+				ReportPrinter.WriteRow(RowValues(1), 0, RowValues(2), 0, RowValues(3), 0, RowValues(4), 0, RowValues(5), 0, RowValues(6), 0, Document)
 			Next RowCnt
 			ReportPrinter.WriteBlankLine(Document)
 			' The footer gives the t-value, a label chosen by Deming_DF_Type (Classic or
@@ -75,12 +75,12 @@ Partial Friend NotInheritable Class DemingRegressionReport
 		ReportPrinter.WriteSectionHeader(StringTable.GetString(714360) & If(Regression.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(Regression.GroupingLabels(GrpNum), False), ""), "", 0, Document)
 		ReportPrinter.ApplyTabStops(Rulers(6), Document)
 		ReportPrinter.ApplyFormatting(Document, 1, 0)
-		ReportPrinter.Invoke(StringTable.GetString(198178), 0, StringTable.GetString(50054), 0, StringTable.GetString(340985), 0, StringTable.GetString(1000865), 0, StringTable.GetString(340985), 0, StringTable.GetString(340985), 0, Document)
+		ReportPrinter.WriteRow(StringTable.GetString(198178), 0, StringTable.GetString(50054), 0, StringTable.GetString(340985), 0, StringTable.GetString(1000865), 0, StringTable.GetString(340985), 0, StringTable.GetString(340985), 0, Document)
 		' The confidence level is shown as a percentage; for example, an Alpha_CI of 0.05 prints
 		' as 95.
-		ReportPrinter.Invoke(StringTable.GetString(198178), 0, StringTable.GetString(50054), 0, StringTable.GetString(340985), 0, StringTable.GetString(914646), 0, StringTable.GetString(416322) & 100 * (1 - Regression.Alpha_CI) & StringTable.GetString(29085), 0, StringTable.GetString(416393) & 100 * (1 - Regression.Alpha_CI) & StringTable.GetString(29085), 0, Document)
-		ReportPrinter.Invoke(StringTable.GetString(198178), 0, StringTable.GetString(50054), 0, StringTable.GetString(644428), 0, StringTable.GetString(1000886), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, Document)
-		ReportPrinter.Invoke(StringTable.GetString(553675), 0, StringTable.GetString(352848), 0, StringTable.GetString(1000842), 0, StringTable.GetString(1000907), 0, StringTable.GetString(1000928), 0, StringTable.GetString(1000928), 0, Document)
+		ReportPrinter.WriteRow(StringTable.GetString(198178), 0, StringTable.GetString(50054), 0, StringTable.GetString(340985), 0, StringTable.GetString(914646), 0, StringTable.GetString(416322) & 100 * (1 - Regression.Alpha_CI) & StringTable.GetString(29085), 0, StringTable.GetString(416393) & 100 * (1 - Regression.Alpha_CI) & StringTable.GetString(29085), 0, Document)
+		ReportPrinter.WriteRow(StringTable.GetString(198178), 0, StringTable.GetString(50054), 0, StringTable.GetString(644428), 0, StringTable.GetString(1000886), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, Document)
+		ReportPrinter.WriteRow(StringTable.GetString(553675), 0, StringTable.GetString(352848), 0, StringTable.GetString(1000842), 0, StringTable.GetString(1000907), 0, StringTable.GetString(1000928), 0, StringTable.GetString(1000928), 0, Document)
 		ReportPrinter.ApplyFormatting(Document, 0, 0)
 	End Sub
 
@@ -107,7 +107,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
 				RowValues(3) = ValueFormatter.FormatValue(.YPredSE_X(RowCnt), DecimalFormat.SD)
 				RowValues(4) = ValueFormatter.FormatValue(.YPredLCL_X(RowCnt), DecimalFormat.Predicted)
 				RowValues(5) = ValueFormatter.FormatValue(.YPredUCL_X(RowCnt), DecimalFormat.Predicted)
-				ReportPrinter.Invoke(RowValues(1), 0, RowValues(2), 0, RowValues(3), 0, RowValues(4), 0, RowValues(5), 0, Document)
+				ReportPrinter.WriteRow(RowValues(1), 0, RowValues(2), 0, RowValues(3), 0, RowValues(4), 0, RowValues(5), 0, Document)
 			Next RowCnt
 			ReportPrinter.WriteBlankLine(Document)
 			ReportPrinter.WriteCells(StringTable.GetString(1000043) & ValueFormatter.FormatValue(.TValue_CI, DecimalFormat.TS) & StringTable.GetString(1000156) & If(Regression.Deming_DF_Type = Global.Reporting.Regression.DfKind.Classic, StringTable.GetString(999585), StringTable.GetString(999578)) & StringTable.GetString(567839) & .DF & StringTable.GetString(1000171), 0, Document)

@@ -22,8 +22,8 @@ Partial Friend NotInheritable Class DemingRegressionReport
       ReportPrinter.ApplyFormatting(Document, 1, 0)
 
 
-      ReportPrinter.Invoke(StringTable.GetString(340985), 0, StringTable.GetString(50054), 0, StringTable.GetString(893770), 0, StringTable.GetString(340974), 0, StringTable.GetString(951429), 0, StringTable.GetString(340974), 0, Document)
-      ReportPrinter.Invoke(StringTable.GetString(716322), 0, StringTable.GetString(191240), 0, StringTable.GetString(204463), 0, StringTable.GetString(999895), 0, StringTable.GetString(463147), 0, StringTable.GetString(999906), 0, Document)
+      ReportPrinter.WriteRow(StringTable.GetString(340985), 0, StringTable.GetString(50054), 0, StringTable.GetString(893770), 0, StringTable.GetString(340974), 0, StringTable.GetString(951429), 0, StringTable.GetString(340974), 0, Document)
+      ReportPrinter.WriteRow(StringTable.GetString(716322), 0, StringTable.GetString(191240), 0, StringTable.GetString(204463), 0, StringTable.GetString(999895), 0, StringTable.GetString(463147), 0, StringTable.GetString(999906), 0, Document)
       ReportPrinter.ApplyFormatting(Document, 0, 0)
 
       'Write out output.
@@ -47,7 +47,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
          RowValues(6) = ValueFormatter.FormatValue(Math.Sqrt(.S2ey) / .YMean, Me.DecimalFormat.SD)
 
          ' Only the mean column gets the extra RowSpacing.
-         ReportPrinter.Invoke(RowValues(1), 0, RowValues(2), 0, RowValues(3), Me.RowSpacing, RowValues(4), 0, RowValues(5), 0, RowValues(6), 0, Document)
+         ReportPrinter.WriteRow(RowValues(1), 0, RowValues(2), 0, RowValues(3), Me.RowSpacing, RowValues(4), 0, RowValues(5), 0, RowValues(6), 0, Document)
 
          'X Variable
          RowValues(1) = StringTable.GetString(999924) & Me.XVarText
@@ -60,7 +60,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
          RowValues(4) = ValueFormatter.FormatValue(Math.Sqrt(.S2ex), Me.DecimalFormat.SD)
          RowValues(5) = ValueFormatter.FormatValue(.S2ex, Me.DecimalFormat.SD)
          RowValues(6) = ValueFormatter.FormatValue(Math.Sqrt(.S2ex) / .XMean, Me.DecimalFormat.SD)
-         ReportPrinter.Invoke(RowValues(1), 0, RowValues(2), 0, RowValues(3), Me.RowSpacing, RowValues(4), 0, RowValues(5), 0, RowValues(6), 0, Document)
+         ReportPrinter.WriteRow(RowValues(1), 0, RowValues(2), 0, RowValues(3), Me.RowSpacing, RowValues(4), 0, RowValues(5), 0, RowValues(6), 0, Document)
          ReportPrinter.WriteBlankLine(Document)
 
          'LAMBDA

@@ -29,14 +29,14 @@ Namespace Reporting
 			Call ReportPrinter.WriteSectionTitle(title & groupText, 0, Document)
 			Call ReportPrinter.ApplyTabStops(Rulers(3), Document)
 			Call ReportPrinter.ApplyFormatting(Document, 1, 0)
-			Call ReportPrinter.Invoke(StringTable.GetString(892831), 0, StringTable.GetString(340985), 0, StringTable.GetString(714068), 0, StringTable.GetString(119935), 0, "", 0, "", 0, Document)
+			Call ReportPrinter.WriteRow(StringTable.GetString(892831), 0, StringTable.GetString(340985), 0, StringTable.GetString(714068), 0, StringTable.GetString(119935), 0, "", 0, "", 0, Document)
 			' The confidence level in the limit headers is derived from Alpha_CI; for example,
 			' Alpha_CI = 0.05 gives 100 * 0.95 = 95.
-			Call ReportPrinter.Invoke(StringTable.GetString(892831), 0, StringTable.GetString(951361), 0, StringTable.GetString(894117), 0, StringTable.GetString(119935), 0, _
+			Call ReportPrinter.WriteRow(StringTable.GetString(892831), 0, StringTable.GetString(951361), 0, StringTable.GetString(894117), 0, StringTable.GetString(119935), 0, _
 			                          StringTable.GetString(416322) & CStr(100 * (1 - Regression.Alpha_CI)) & StringTable.GetString(29085), 0, _
 			                          StringTable.GetString(416393) & CStr(100 * (1 - Regression.Alpha_CI)) & StringTable.GetString(29085), 0, Document)
-			Call ReportPrinter.Invoke(StringTable.GetString(892831), 0, StringTable.GetString(821983), 0, StringTable.GetString(894136), 0, StringTable.GetString(119935), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, Document)
-			Call ReportPrinter.Invoke(StringTable.GetString(796405), 0, StringTable.GetString(951488), 0, StringTable.GetString(999986), 0, StringTable.GetString(797856), 0, StringTable.GetString(1000005), 0, StringTable.GetString(1000005), 0, Document)
+			Call ReportPrinter.WriteRow(StringTable.GetString(892831), 0, StringTable.GetString(821983), 0, StringTable.GetString(894136), 0, StringTable.GetString(119935), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, Document)
+			Call ReportPrinter.WriteRow(StringTable.GetString(796405), 0, StringTable.GetString(951488), 0, StringTable.GetString(999986), 0, StringTable.GetString(797856), 0, StringTable.GetString(1000005), 0, StringTable.GetString(1000005), 0, Document)
 			Call ReportPrinter.ApplyFormatting(Document, 0, 0)
 			With Regression.Group(d)
 				' Index 0 is never used, so elements 1 to 6 map to the six table columns.
@@ -47,7 +47,7 @@ Namespace Reporting
 				RowValues(4) = .DF
 				RowValues(5) = ValueFormatter.FormatValue(.BetaLCL(0), DecimalFormat.Beta)
 				RowValues(6) = ValueFormatter.FormatValue(.BetaUCL(0), DecimalFormat.Beta)
-				Call ReportPrinter.Invoke(RowValues(1), 0, RowValues(2), 0, RowValues(3), RowSpacing, RowValues(4), 0, RowValues(5), 0, RowValues(6), 0, Document)
+				Call ReportPrinter.WriteRow(RowValues(1), 0, RowValues(2), 0, RowValues(3), RowSpacing, RowValues(4), 0, RowValues(5), 0, RowValues(6), 0, Document)
 				RowValues(1) = StringTable.GetString(1000028) & XVarText & StringTable.GetString(36888)
 				' A slope label longer than 15 characters is printed on its own line, and the
 				' coefficient row then starts with an empty label cell.
@@ -60,7 +60,7 @@ Namespace Reporting
 				RowValues(4) = .DF
 				RowValues(5) = ValueFormatter.FormatValue(.BetaLCL(1), DecimalFormat.Beta)
 				RowValues(6) = ValueFormatter.FormatValue(.BetaUCL(1), DecimalFormat.Beta)
-				Call ReportPrinter.Invoke(RowValues(1), 0, RowValues(2), 0, RowValues(3), RowSpacing, RowValues(4), 0, RowValues(5), 0, RowValues(6), 0, Document)
+				Call ReportPrinter.WriteRow(RowValues(1), 0, RowValues(2), 0, RowValues(3), RowSpacing, RowValues(4), 0, RowValues(5), 0, RowValues(6), 0, Document)
 				Call ReportPrinter.WriteBlankLine(Document)
 				' Depends on Deming_DF_Type: only DfKind.Classic selects the first df wording.
 				Call ReportPrinter.WriteCells(StringTable.GetString(1000043) & ValueFormatter.FormatValue(.TValue_CI, DecimalFormat.TS) & StringTable.GetString(1000156) & _

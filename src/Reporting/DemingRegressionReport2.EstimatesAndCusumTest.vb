@@ -159,7 +159,7 @@ Partial Friend NotInheritable Class DemingRegressionReport2
 		ReportPrinter.ApplyFormatting(_textDocument, 1, 0)
 		
 		ReportPrinter.WriteCells(StringTable.GetString(81903), 0, StringTable.GetString(1178437), 0, StringTable.GetString(1178437), 0, StringTable.GetString(1178456), 0, _textDocument)
-		ReportPrinter.Invoke(StringTable.GetString(1178489), 0, StringTable.GetString(1178504), 0, StringTable.GetString(1178523), 0, StringTable.GetString(913744) & _regression.AlphaTStr & StringTable.GetString(233983), 0, _textDocument, 0, _textDocument)
+		ReportPrinter.WriteRow(StringTable.GetString(1178489), 0, StringTable.GetString(1178504), 0, StringTable.GetString(1178523), 0, StringTable.GetString(913744) & _regression.AlphaTStr & StringTable.GetString(233983), 0, _textDocument, 0, _textDocument)
 		
 		ReportPrinter.ApplyFormatting(_textDocument, 0, 0)
 		

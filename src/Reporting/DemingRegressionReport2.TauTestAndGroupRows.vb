@@ -56,14 +56,14 @@ Namespace Reporting
             h2 = StringTable.GetString(416393) + _regression.AlphaCIStr +
                  StringTable.GetString(1179022)
 
-            ReportPrinter.Invoke(
+            ReportPrinter.WriteRow(
              StringTable.GetString(1179027), 0,
              h1, 0, h2, 0,
              StringTable.GetString(1179050), 0,
              StringTable.GetString(894855), 0,
              StringTable.GetString(796544), 0, _textDocument)
 
-            ReportPrinter.Invoke(
+            ReportPrinter.WriteRow(
              StringTable.GetString(1179073), 0,
              StringTable.GetString(847078), 0,
              StringTable.GetString(847078), 0,
@@ -72,7 +72,7 @@ Namespace Reporting
              StringTable.GetString(1179119), 0, _textDocument)
 
 
-            ReportPrinter.Invoke(
+            ReportPrinter.WriteRow(
              StringTable.GetString(201047), 0,
              StringTable.GetString(1179140), 0,
              StringTable.GetString(1179140), 0,
@@ -104,7 +104,7 @@ Namespace Reporting
                 End If
                 ' The extra spacing after the third cell separates the tau confidence limits from
                 ' the z and p columns.
-                ReportPrinter.Invoke(_cellValues(1), 0, _cellValues(2), 0, _cellValues(3), _sectionSpacing, _cellValues(4), 0,
+                ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), 0, _cellValues(3), _sectionSpacing, _cellValues(4), 0,
                           _cellValues(5), 0, _cellValues(6), 0, _textDocument)
 
                 ReportPrinter.WriteBlankLine(_textDocument)
@@ -262,7 +262,7 @@ Namespace Reporting
             ReportPrinter.ApplyTabStops(_rulers(5), _textDocument)
             ReportPrinter.ApplyFormatting(_textDocument, 1, 0)
 
-            ReportPrinter.Invoke(
+            ReportPrinter.WriteRow(
                StringTable.GetString(198178), 0,
                StringTable.GetString(50054), 0,
                StringTable.GetString(50054), 0,
@@ -271,7 +271,7 @@ Namespace Reporting
                StringTable.GetString(913449), 0, _textDocument)
 
 
-            ReportPrinter.Invoke(
+            ReportPrinter.WriteRow(
                 StringTable.GetString(198178), 0,
                 StringTable.GetString(50054), 0,
                 StringTable.GetString(50054), 0,
@@ -279,7 +279,7 @@ Namespace Reporting
                 StringTable.GetString(568862), 0,
                 StringTable.GetString(1001006), 0, _textDocument)
 
-            ReportPrinter.Invoke(
+            ReportPrinter.WriteRow(
                 StringTable.GetString(553675), 0,
                 StringTable.GetString(352848), 0,
                 StringTable.GetString(352851), 0,

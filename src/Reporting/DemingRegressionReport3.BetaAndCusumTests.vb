@@ -152,7 +152,7 @@ Namespace Reporting
 
             Call ReportPrinter.WriteCells(StringTable.GetString(81903), 0, StringTable.GetString(1178437), 0, _
                 StringTable.GetString(1178437), 0, StringTable.GetString(1178456), 0, OutputDocument)
-            Call ReportPrinter.Invoke(StringTable.GetString(1178489), 0, StringTable.GetString(1178504), 0, _
+            Call ReportPrinter.WriteRow(StringTable.GetString(1178489), 0, StringTable.GetString(1178504), 0, _
                 StringTable.GetString(1178523), 0, _
                 StringTable.GetString(913744) & Analysis.AlphaTStr & StringTable.GetString(233983), 0, _
                 OutputDocument, 0, OutputDocument)

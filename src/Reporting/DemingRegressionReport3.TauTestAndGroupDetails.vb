@@ -34,9 +34,9 @@ Partial Friend NotInheritable Class DemingRegressionReport3
 
         DR2Alpha = StringTable.GetString(416322) & Analysis.AlphaCIStr & StringTable.GetString(1179022)
         DR2Beta = StringTable.GetString(416393) & Analysis.AlphaCIStr & StringTable.GetString(1179022)
-        ReportPrinter.Invoke(StringTable.GetString(1179027), 0, DR2Alpha, 0, DR2Beta, 0, StringTable.GetString(1179050), 0, StringTable.GetString(894855), 0, StringTable.GetString(796544), 0, OutputDocument)
-        ReportPrinter.Invoke(StringTable.GetString(1179073), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, StringTable.GetString(1179096), 0, StringTable.GetString(894855), 0, StringTable.GetString(1179119), 0, OutputDocument)
-        ReportPrinter.Invoke(StringTable.GetString(201047), 0, StringTable.GetString(1179140), 0, StringTable.GetString(1179140), 0, StringTable.GetString(1179163), 0, StringTable.GetString(817308), 0, StringTable.GetString(913744) & Analysis.AlphaTStr & StringTable.GetString(233983), 0, OutputDocument)
+        ReportPrinter.WriteRow(StringTable.GetString(1179027), 0, DR2Alpha, 0, DR2Beta, 0, StringTable.GetString(1179050), 0, StringTable.GetString(894855), 0, StringTable.GetString(796544), 0, OutputDocument)
+        ReportPrinter.WriteRow(StringTable.GetString(1179073), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, StringTable.GetString(1179096), 0, StringTable.GetString(894855), 0, StringTable.GetString(1179119), 0, OutputDocument)
+        ReportPrinter.WriteRow(StringTable.GetString(201047), 0, StringTable.GetString(1179140), 0, StringTable.GetString(1179140), 0, StringTable.GetString(1179163), 0, StringTable.GetString(817308), 0, StringTable.GetString(913744) & Analysis.AlphaTStr & StringTable.GetString(233983), 0, OutputDocument)
         ReportPrinter.ApplyFormatting(OutputDocument, 0, 0)
 
         With Analysis.Group(d)
@@ -55,7 +55,7 @@ Partial Friend NotInheritable Class DemingRegressionReport3
             Else
                 CellValues(6) = StringTable.GetString(199621)
             End If
-            ReportPrinter.Invoke(CellValues(1), 0, CellValues(2), 0, CellValues(3), TauIndent, CellValues(4), 0, CellValues(5), 0, CellValues(6), 0, OutputDocument)
+            ReportPrinter.WriteRow(CellValues(1), 0, CellValues(2), 0, CellValues(3), TauIndent, CellValues(4), 0, CellValues(5), 0, CellValues(6), 0, OutputDocument)
             ReportPrinter.WriteBlankLine(OutputDocument)
             ReportPrinter.WriteCells(StringTable.GetString(1181086), 0, OutputDocument)
             ' Unlike the decision cell, this note also needs a positive tau; both compare
@@ -169,9 +169,9 @@ Partial Friend NotInheritable Class DemingRegressionReport3
         ReportPrinter.WriteSectionHeader(s & s2, "", 0, OutputDocument)
         ReportPrinter.ApplyTabStops(Rulers(5), OutputDocument)
         ReportPrinter.ApplyFormatting(OutputDocument, 1, 0)
-        ReportPrinter.Invoke(StringTable.GetString(198178), 0, StringTable.GetString(50054), 0, StringTable.GetString(50054), 0, StringTable.GetString(915714), 0, StringTable.GetString(892831), 0, StringTable.GetString(913449), 0, OutputDocument)
-        ReportPrinter.Invoke(StringTable.GetString(198178), 0, StringTable.GetString(50054), 0, StringTable.GetString(50054), 0, StringTable.GetString(808044), 0, StringTable.GetString(568862), 0, StringTable.GetString(1001006), 0, OutputDocument)
-        ReportPrinter.Invoke(StringTable.GetString(553675), 0, StringTable.GetString(352848), 0, StringTable.GetString(352851), 0, StringTable.GetString(1179754), 0, StringTable.GetString(1179775), 0, StringTable.GetString(1001063), 0, OutputDocument)
+        ReportPrinter.WriteRow(StringTable.GetString(198178), 0, StringTable.GetString(50054), 0, StringTable.GetString(50054), 0, StringTable.GetString(915714), 0, StringTable.GetString(892831), 0, StringTable.GetString(913449), 0, OutputDocument)
+        ReportPrinter.WriteRow(StringTable.GetString(198178), 0, StringTable.GetString(50054), 0, StringTable.GetString(50054), 0, StringTable.GetString(808044), 0, StringTable.GetString(568862), 0, StringTable.GetString(1001006), 0, OutputDocument)
+        ReportPrinter.WriteRow(StringTable.GetString(553675), 0, StringTable.GetString(352848), 0, StringTable.GetString(352851), 0, StringTable.GetString(1179754), 0, StringTable.GetString(1179775), 0, StringTable.GetString(1001063), 0, OutputDocument)
         ReportPrinter.ApplyFormatting(OutputDocument, 0, 0)
 
     End Sub

@@ -15,8 +15,8 @@ Namespace Reporting
 			' In plot mode 0 there are six columns including residual and percent error, and in
 			' the other mode there are four. These must match the rows written below.
 			If _plotMode = 0 Then
-				ReportPrinter.Invoke("", 0, "", 0, _messages(35), 0, _messages(38), 0, _messages(35), 0, _messages(7), 0, _heWriter)
-				ReportPrinter.Invoke(_messages(29), 0, _messages(32), 0, _messages(28), 0, _messages(28), 0, _messages(39), 0, _messages(39), 0, _heWriter)
+				ReportPrinter.WriteRow("", 0, "", 0, _messages(35), 0, _messages(38), 0, _messages(35), 0, _messages(7), 0, _heWriter)
+				ReportPrinter.WriteRow(_messages(29), 0, _messages(32), 0, _messages(28), 0, _messages(28), 0, _messages(39), 0, _messages(39), 0, _heWriter)
 			Else
 				ReportPrinter.WriteCells("", 0, "", 0, _messages(35), 0, _messages(38), 0, _heWriter)
 				ReportPrinter.WriteCells(_messages(29), 0, _messages(32), 0, _messages(28), 0, _messages(28), 0, _heWriter)
@@ -90,7 +90,7 @@ Namespace Reporting
 					If (_useColumnMode <> 0) Then
 						ReportPrinter.WriteCells(_rowLabel, 0, _columnLabel, 0, ValueFormatter.FormatValue(_pairDistances(_pairCounter), StringTable.GetString(892374)), _zeroIndex, ValueFormatter.FormatValue(_expectedValue, StringTable.GetString(892374)), _zeroIndex, _heWriter)
 					Else
-						ReportPrinter.Invoke(_rowLabel, 0, _columnLabel, 0, ValueFormatter.FormatValue(_pairDistances(_pairCounter), StringTable.GetString(892374)), _zeroIndex, ValueFormatter.FormatValue(_expectedValue, StringTable.GetString(892374)), _zeroIndex, ValueFormatter.FormatValue(_residual, StringTable.GetString(892374)), _zeroIndex, ValueFormatter.FormatValue(_percentChange, StringTable.GetString(894086)), _zeroIndex, _heWriter)
+						ReportPrinter.WriteRow(_rowLabel, 0, _columnLabel, 0, ValueFormatter.FormatValue(_pairDistances(_pairCounter), StringTable.GetString(892374)), _zeroIndex, ValueFormatter.FormatValue(_expectedValue, StringTable.GetString(892374)), _zeroIndex, ValueFormatter.FormatValue(_residual, StringTable.GetString(892374)), _zeroIndex, ValueFormatter.FormatValue(_percentChange, StringTable.GetString(894086)), _zeroIndex, _heWriter)
 					End If
 
 					' Resetting the tick count makes the next pair reprint the column headers on
@@ -165,8 +165,8 @@ Namespace Reporting
 			ReportPrinter.ApplyFormatting(_heWriter, 1, 1)
 			ReportPrinter.WriteSectionTitle(_messages(50), 0, _heWriter)
 			ReportPrinter.ApplyTabStops(_rulers(8), _heWriter)
-			ReportPrinter.Invoke(_messages(54), 0, _messages(45), 0, "", 0, _messages(53), 0, _messages(9), 0, _heWriter)
-			ReportPrinter.Invoke(_messages(55), 0, _messages(47), 0, _messages(19), 0, _messages(51), 0, _messages(52), 0, _heWriter)
+			ReportPrinter.WriteRow(_messages(54), 0, _messages(45), 0, "", 0, _messages(53), 0, _messages(9), 0, _heWriter)
+			ReportPrinter.WriteRow(_messages(55), 0, _messages(47), 0, _messages(19), 0, _messages(51), 0, _messages(52), 0, _heWriter)
 			ReportPrinter.ApplyFormatting(_heWriter, 0, 0)
 		End Sub
 
@@ -201,7 +201,7 @@ Namespace Reporting
 
 				' The cluster size is offset by 56 into _messages, so every size must map to an
 				' existing entry.
-				ReportPrinter.Invoke(_rowCursor, 0, ValueFormatter.FormatValue(_clusterWeights(_rowCursor), StringTable.GetString(894086)), _zeroIndex, ValueFormatter.FormatValue(_clusterCentres(_rowCursor), StringTable.GetString(892374)), _zeroIndex, _messages(_clusterSizes(_rowCursor) + 56), 0, _rowLabel, 0, _heWriter)
+				ReportPrinter.WriteRow(_rowCursor, 0, ValueFormatter.FormatValue(_clusterWeights(_rowCursor), StringTable.GetString(894086)), _zeroIndex, ValueFormatter.FormatValue(_clusterCentres(_rowCursor), StringTable.GetString(892374)), _zeroIndex, _messages(_clusterSizes(_rowCursor) + 56), 0, _rowLabel, 0, _heWriter)
 
 				If (_progressTicks = ReportSettings.PageLayout.PageLimit) Then
 					_progressTicks = 0

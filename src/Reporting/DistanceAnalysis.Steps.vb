@@ -27,7 +27,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
         ReportPrinter.ApplyFormatting(_heWriter, 1, 1)
         ReportPrinter.WriteSectionTitle(_messages(2), 0, _heWriter)
         ReportPrinter.ApplyTabStops(_rulers(3), _heWriter)
-        ReportPrinter.Invoke(_messages(16), 0, "Eigenvalue", 0, "Percent", 0, "Cumulative Percent", 0, "", 0, _heWriter)
+        ReportPrinter.WriteRow(_messages(16), 0, "Eigenvalue", 0, "Percent", 0, "Cumulative Percent", 0, "", 0, _heWriter)
         ReportPrinter.ApplyFormatting(_heWriter, 0, 0)
     End Sub
 

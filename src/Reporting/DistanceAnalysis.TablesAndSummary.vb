@@ -38,7 +38,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
             Else
                 _reportTitle = StringTable.GetString(233995)
             End If
-            ReportPrinter.Invoke(_outputFile, 0, ValueFormatter.FormatValue(_eigenValues(_rowCursor), StringTable.GetString(894086)), _zeroIndex, ValueFormatter.FormatValue(Threshold, StringTable.GetString(894086)), _zeroIndex, ValueFormatter.FormatValue(_progressValue, StringTable.GetString(894086)), _zeroIndex, _reportTitle, 0, _heWriter)
+            ReportPrinter.WriteRow(_outputFile, 0, ValueFormatter.FormatValue(_eigenValues(_rowCursor), StringTable.GetString(894086)), _zeroIndex, ValueFormatter.FormatValue(Threshold, StringTable.GetString(894086)), _zeroIndex, ValueFormatter.FormatValue(_progressValue, StringTable.GetString(894086)), _zeroIndex, _reportTitle, 0, _heWriter)
 
             ' Break only when the page is full and rows remain, so no header lands on an empty
             ' last page; resetting the counter makes the next row redraw the header.

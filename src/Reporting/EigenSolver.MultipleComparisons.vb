@@ -290,10 +290,10 @@ Partial Module EigenSolver
                             s(6) = ValueFormatter.FormatValue(cell.PairProbs(i, i2), cell.ProbFormat)
 
                             If Len(s(1)) <= cell.LabelWidth Then
-                                Call ReportPrinter.Invoke(s(1), 0, s(2), 0, s(3), 0, s(4), 0, s(5), 0, s(6), 0, report)
+                                Call ReportPrinter.WriteRow(s(1), 0, s(2), 0, s(3), 0, s(4), 0, s(5), 0, s(6), 0, report)
                             Else
                                 Call ReportPrinter.WriteCells(s(1), 0, report)
-                                Call ReportPrinter.Invoke("", 0, s(2), 0, s(3), 0, s(4), 0, s(5), 0, s(6), 0, report)
+                                Call ReportPrinter.WriteRow("", 0, s(2), 0, s(3), 0, s(4), 0, s(5), 0, s(6), 0, report)
                             End If
                             If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit Then o = 0
                         End If

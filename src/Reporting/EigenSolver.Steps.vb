@@ -104,7 +104,7 @@ Partial Module EigenSolver
             Case 24
                 ReportPrinter.WriteRow(StringTable.GetString(111410), 0, StringTable.GetString(623777), 0, StringTable.GetString(204463), 0, "Lower", 0, "min Diff", 0, "Upper", 0, "|t crit|", 0, report)
             Case 26
-                ReportPrinter.Invoke(StringTable.GetString(111410), 0, StringTable.GetString(623777), 0, StringTable.GetString(204463), 0, "Stat", 0, "Pair stat", 0, "p", 0, report)
+                ReportPrinter.WriteRow(StringTable.GetString(111410), 0, StringTable.GetString(623777), 0, StringTable.GetString(204463), 0, "Stat", 0, "Pair stat", 0, "p", 0, report)
             Case Else
                 ReportPrinter.WriteRow(StringTable.GetString(111410), 0, StringTable.GetString(623777), 0, StringTable.GetString(204463), 0, "Lower", 0, "Diff", 0, "Upper", 0, IIf(cell.ReportType = 25, "p", ""), 0, report)
         End Select

@@ -17,8 +17,8 @@ Partial Friend NotInheritable Class ExperimentReport
 		ReportPrinter.ApplyFormatting(Writer, 0, 0)
 		ReportPrinter.ApplyFormatting(Writer, 1, 1)
 		ReportPrinter.ApplyTabStops(Rulers(4), Writer)
-		ReportPrinter.Invoke(StringTable.GetString(799489), 0, StringTable.GetString(799489), 0, "", 0, "", 0, StringTable.GetString(844446), 0, StringTable.GetString(128886), 0, Writer)
-		ReportPrinter.Invoke(StringTable.GetString(808514), 0, StringTable.GetString(64943), 0, StringTable.GetString(1021100), 0, StringTable.GetString(1021113), 0, StringTable.GetString(799531), 0, StringTable.GetString(340974), 0, Writer)
+		ReportPrinter.WriteRow(StringTable.GetString(799489), 0, StringTable.GetString(799489), 0, "", 0, "", 0, StringTable.GetString(844446), 0, StringTable.GetString(128886), 0, Writer)
+		ReportPrinter.WriteRow(StringTable.GetString(808514), 0, StringTable.GetString(64943), 0, StringTable.GetString(1021100), 0, StringTable.GetString(1021113), 0, StringTable.GetString(799531), 0, StringTable.GetString(340974), 0, Writer)
 		ReportPrinter.ApplyFormatting(Writer, 0, 0)
 		If RowCountN > 0 Then
 			' The mean's standard error is sqrt(variance / N); variance 8 and N = 16 give 0.707.
@@ -26,7 +26,7 @@ Partial Friend NotInheritable Class ExperimentReport
 		Else
 			StdError = 0
 		End If
-		ReportPrinter.Invoke(StringTable.GetString(5586), 0, StringTable.GetString(1021126), 0, "", 0, "", 0, ValueFormatter.FormatValue(Mean, NumberFormat), ZeroPad, ValueFormatter.FormatValue(StdError, NumberFormat), ZeroPad, Writer)
+		ReportPrinter.WriteRow(StringTable.GetString(5586), 0, StringTable.GetString(1021126), 0, "", 0, "", 0, ValueFormatter.FormatValue(Mean, NumberFormat), ZeroPad, ValueFormatter.FormatValue(StdError, NumberFormat), ZeroPad, Writer)
 		If StdDevMean > 0 Then
 			' An effect's standard error is sqrt(4 × variance / N), twice the mean's; variance 8
 			' and N = 16 give 1.414 for every row.
@@ -36,7 +36,7 @@ Partial Friend NotInheritable Class ExperimentReport
 		End If
 		For TermIndex = 1 To TotalColumns
 			ParseLine()
-			ReportPrinter.Invoke(CStr(TermIndex), 0, Summary, 0, ValueFormatter.FormatValue(Averages(TermIndex), NumberFormat), ZeroPad, ValueFormatter.FormatValue(Spread(TermIndex), NumberFormat), ZeroPad, ValueFormatter.FormatValue(Highs(TermIndex), NumberFormat), ZeroPad, ValueFormatter.FormatValue(StdError, NumberFormat), ZeroPad, Writer)
+			ReportPrinter.WriteRow(CStr(TermIndex), 0, Summary, 0, ValueFormatter.FormatValue(Averages(TermIndex), NumberFormat), ZeroPad, ValueFormatter.FormatValue(Spread(TermIndex), NumberFormat), ZeroPad, ValueFormatter.FormatValue(Highs(TermIndex), NumberFormat), ZeroPad, ValueFormatter.FormatValue(StdError, NumberFormat), ZeroPad, Writer)
 		Next
 		ReportPrinter.WriteBlankLine(Writer)
 	End Sub

@@ -93,8 +93,8 @@ Partial Friend NotInheritable Class ExperimentReport
 
         ReportPrinter.ApplyTabStops(Rulers(4), Writer)
 
-        ReportPrinter.Invoke(StringTable.GetString(799489), 0, StringTable.GetString(799489), 0, "", 0, "", 0, StringTable.GetString(844446), 0, StringTable.GetString(128886), 0, Writer)
-        ReportPrinter.Invoke(StringTable.GetString(808514), 0, StringTable.GetString(64943), 0, StringTable.GetString(1021100), 0, StringTable.GetString(1021113), 0, StringTable.GetString(799531), 0, StringTable.GetString(340974), 0, Writer)
+        ReportPrinter.WriteRow(StringTable.GetString(799489), 0, StringTable.GetString(799489), 0, "", 0, "", 0, StringTable.GetString(844446), 0, StringTable.GetString(128886), 0, Writer)
+        ReportPrinter.WriteRow(StringTable.GetString(808514), 0, StringTable.GetString(64943), 0, StringTable.GetString(1021100), 0, StringTable.GetString(1021113), 0, StringTable.GetString(799531), 0, StringTable.GetString(340974), 0, Writer)
 
         ReportPrinter.ApplyFormatting(Writer, 0, 0)
 
@@ -106,7 +106,7 @@ Partial Friend NotInheritable Class ExperimentReport
             StdError = 0
         End If
 
-        ReportPrinter.Invoke(StringTable.GetString(5586), 0, StringTable.GetString(1021126), 0, "", 0, "", 0, ValueFormatter.FormatValue(Mean, NumberFormat), ZeroPad, ValueFormatter.FormatValue(StdError, NumberFormat), ZeroPad, Writer)
+        ReportPrinter.WriteRow(StringTable.GetString(5586), 0, StringTable.GetString(1021126), 0, "", 0, "", 0, ValueFormatter.FormatValue(Mean, NumberFormat), ZeroPad, ValueFormatter.FormatValue(StdError, NumberFormat), ZeroPad, Writer)
 
         If StdDevMean > 0 Then
             ' Twice the standard error of the mean, since sqrt(4 * v / n) = 2 * sqrt(v / n); with
@@ -131,7 +131,7 @@ Partial Friend NotInheritable Class ExperimentReport
             ' rank order built from the magnitudes.
             TermIndex = Ranks(TotalColumns - RowIndex + 1)
             ParseLine()
-            ReportPrinter.Invoke(CStr(TermIndex), 0, Summary, 0, ValueFormatter.FormatValue(Averages(TermIndex), NumberFormat), ZeroPad, ValueFormatter.FormatValue(Spread(TermIndex), NumberFormat), ZeroPad, ValueFormatter.FormatValue(Highs(TermIndex), NumberFormat), ZeroPad, ValueFormatter.FormatValue(StdError, NumberFormat), ZeroPad, Writer)
+            ReportPrinter.WriteRow(CStr(TermIndex), 0, Summary, 0, ValueFormatter.FormatValue(Averages(TermIndex), NumberFormat), ZeroPad, ValueFormatter.FormatValue(Spread(TermIndex), NumberFormat), ZeroPad, ValueFormatter.FormatValue(Highs(TermIndex), NumberFormat), ZeroPad, ValueFormatter.FormatValue(StdError, NumberFormat), ZeroPad, Writer)
         Next
         Array.Clear(Magnitudes, 0, Magnitudes.Length)
         Ranks = Nothing

@@ -83,19 +83,19 @@ Namespace Reporting
 
                             ReportPrinter.ApplyTabStops(Rulers(6), Writer)
 
-                            Call ReportPrinter.Invoke("", 0, Headings(1), 0, Headings(1), 0, Headings(1), 0, Headings(1), 0, Writer)
+                            Call ReportPrinter.WriteRow("", 0, Headings(1), 0, Headings(1), 0, Headings(1), 0, Headings(1), 0, Writer)
                             ' The column order is A low C low, A low C high, A high C low, A high
                             ' C high, which matches the cell order in the two data rows below.
-                            Call ReportPrinter.Invoke("", 0, Table(FactorAIndex, 1), 0, Table(FactorAIndex, 1), 0, Table(FactorAIndex, 2), 0, Table(FactorAIndex, 2), 0, Writer)
-                            Call ReportPrinter.Invoke("", 0, Headings(3), 0, Headings(3), 0, Headings(3), 0, Headings(3), 0, Writer)
-                            Call ReportPrinter.Invoke(Headings(2), 0, Table(ThirdFactorIndex, 1), 0, Table(ThirdFactorIndex, 2), 0, Table(ThirdFactorIndex, 1), 0, Table(ThirdFactorIndex, 2), 0, Writer)
+                            Call ReportPrinter.WriteRow("", 0, Table(FactorAIndex, 1), 0, Table(FactorAIndex, 1), 0, Table(FactorAIndex, 2), 0, Table(FactorAIndex, 2), 0, Writer)
+                            Call ReportPrinter.WriteRow("", 0, Headings(3), 0, Headings(3), 0, Headings(3), 0, Headings(3), 0, Writer)
+                            Call ReportPrinter.WriteRow(Headings(2), 0, Table(ThirdFactorIndex, 1), 0, Table(ThirdFactorIndex, 2), 0, Table(ThirdFactorIndex, 1), 0, Table(ThirdFactorIndex, 2), 0, Writer)
 
                             Call ReportPrinter.ApplyFormatting(Writer, 0, 0)
 
                             ' This row is B at level 0: cells (0,0,0), (0,0,1), (1,0,0), (1,0,1).
-                            ReportPrinter.Invoke(Table(FactorBIndex, 1), 0, ValueFormatter.FormatValue(Contrast, NumberFormat), ZeroPad, ValueFormatter.FormatValue(StdDeviation, NumberFormat), ZeroPad, ValueFormatter.FormatValue(FactorAEffect, NumberFormat), ZeroPad, ValueFormatter.FormatValue(SumSquares, NumberFormat), ZeroPad, Writer)
+                            ReportPrinter.WriteRow(Table(FactorBIndex, 1), 0, ValueFormatter.FormatValue(Contrast, NumberFormat), ZeroPad, ValueFormatter.FormatValue(StdDeviation, NumberFormat), ZeroPad, ValueFormatter.FormatValue(FactorAEffect, NumberFormat), ZeroPad, ValueFormatter.FormatValue(SumSquares, NumberFormat), ZeroPad, Writer)
                             ' This row is B at level 1: cells (0,1,0), (0,1,1), (1,1,0), (1,1,1).
-                            ReportPrinter.Invoke(Table(FactorBIndex, 2), 0, ValueFormatter.FormatValue(FactorBEffect, NumberFormat), ZeroPad, ValueFormatter.FormatValue(MeanSquare, NumberFormat), ZeroPad, ValueFormatter.FormatValue(InteractionEffect, NumberFormat), ZeroPad, ValueFormatter.FormatValue(Variance, NumberFormat), ZeroPad, Writer)
+                            ReportPrinter.WriteRow(Table(FactorBIndex, 2), 0, ValueFormatter.FormatValue(FactorBEffect, NumberFormat), ZeroPad, ValueFormatter.FormatValue(MeanSquare, NumberFormat), ZeroPad, ValueFormatter.FormatValue(InteractionEffect, NumberFormat), ZeroPad, ValueFormatter.FormatValue(Variance, NumberFormat), ZeroPad, Writer)
 
                             Call ReportPrinter.WriteBlankLine(Writer)
                         End If

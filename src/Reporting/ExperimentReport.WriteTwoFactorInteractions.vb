@@ -59,19 +59,19 @@ Partial Friend NotInheritable Class ExperimentReport
                     ReportPrinter.WriteBlankLine(Writer)
                     ReportPrinter.ApplyTabStops(Rulers(6), Writer)
 
-                    ReportPrinter.Invoke("", 0, Headings(1), 0, Headings(1), 0, "", 0, "", 0, Writer)
-                    ReportPrinter.Invoke(Headings(2), 0, Table(FactorAIndex, 1), 0, Table(FactorAIndex, 2), 0, "Interaction", 0, "E(Y)", 0, Writer)
+                    ReportPrinter.WriteRow("", 0, Headings(1), 0, Headings(1), 0, "", 0, "", 0, Writer)
+                    ReportPrinter.WriteRow(Headings(2), 0, Table(FactorAIndex, 1), 0, Table(FactorAIndex, 2), 0, "Interaction", 0, "E(Y)", 0, Writer)
 
                     ReportPrinter.ApplyFormatting(Writer, 0, 0)
                     ' Third column is A's effect within this B row. Fourth is the row mean.
-                    ReportPrinter.Invoke(Table(FactorBIndex, 1), 0, ValueFormatter.FormatValue(LowMean, NumberFormat), ZeroPad, ValueFormatter.FormatValue(MidLowMean, NumberFormat), ZeroPad, ValueFormatter.FormatValue(MidLowMean - LowMean, NumberFormat), ZeroPad, ValueFormatter.FormatValue((LowMean + MidLowMean) / 2, NumberFormat), ZeroPad, Writer)
-                    ReportPrinter.Invoke(Table(FactorBIndex, 2), 0, ValueFormatter.FormatValue(MidHighMean, NumberFormat), ZeroPad, ValueFormatter.FormatValue(HighMean, NumberFormat), ZeroPad, ValueFormatter.FormatValue(HighMean - MidHighMean, NumberFormat), ZeroPad, ValueFormatter.FormatValue((MidHighMean + HighMean) / 2, NumberFormat), ZeroPad, Writer)
+                    ReportPrinter.WriteRow(Table(FactorBIndex, 1), 0, ValueFormatter.FormatValue(LowMean, NumberFormat), ZeroPad, ValueFormatter.FormatValue(MidLowMean, NumberFormat), ZeroPad, ValueFormatter.FormatValue(MidLowMean - LowMean, NumberFormat), ZeroPad, ValueFormatter.FormatValue((LowMean + MidLowMean) / 2, NumberFormat), ZeroPad, Writer)
+                    ReportPrinter.WriteRow(Table(FactorBIndex, 2), 0, ValueFormatter.FormatValue(MidHighMean, NumberFormat), ZeroPad, ValueFormatter.FormatValue(HighMean, NumberFormat), ZeroPad, ValueFormatter.FormatValue(HighMean - MidHighMean, NumberFormat), ZeroPad, ValueFormatter.FormatValue((MidHighMean + HighMean) / 2, NumberFormat), ZeroPad, Writer)
                     ' Low=10, MidLow=14, MidHigh=12, High=20 gives A effects of 4 and 8,
                     ' interaction (8-4)/2=2, B effect 16-12=4.
-                    ReportPrinter.Invoke("Interaction", 0, ValueFormatter.FormatValue(MidHighMean - LowMean, NumberFormat), ZeroPad, ValueFormatter.FormatValue(HighMean - MidLowMean, NumberFormat), ZeroPad, ValueFormatter.FormatValue((HighMean - MidHighMean - (MidLowMean - LowMean)) / 2, NumberFormat), ZeroPad, ValueFormatter.FormatValue((MidHighMean + HighMean) / 2 - (LowMean + MidLowMean) / 2, NumberFormat), ZeroPad, Writer)
+                    ReportPrinter.WriteRow("Interaction", 0, ValueFormatter.FormatValue(MidHighMean - LowMean, NumberFormat), ZeroPad, ValueFormatter.FormatValue(HighMean - MidLowMean, NumberFormat), ZeroPad, ValueFormatter.FormatValue((HighMean - MidHighMean - (MidLowMean - LowMean)) / 2, NumberFormat), ZeroPad, ValueFormatter.FormatValue((MidHighMean + HighMean) / 2 - (LowMean + MidLowMean) / 2, NumberFormat), ZeroPad, Writer)
                     ' Column means per A level, A's main effect, then the grand mean (14 in the
                     ' example above).
-                    ReportPrinter.Invoke("E(Y)", 0, ValueFormatter.FormatValue((LowMean + MidHighMean) / 2, NumberFormat), ZeroPad, ValueFormatter.FormatValue((MidLowMean + HighMean) / 2, NumberFormat), ZeroPad, ValueFormatter.FormatValue((MidLowMean + HighMean) / 2 - (LowMean + MidHighMean) / 2, NumberFormat), ZeroPad, ValueFormatter.FormatValue((LowMean + MidHighMean + MidLowMean + HighMean) / 4, NumberFormat), ZeroPad, Writer)
+                    ReportPrinter.WriteRow("E(Y)", 0, ValueFormatter.FormatValue((LowMean + MidHighMean) / 2, NumberFormat), ZeroPad, ValueFormatter.FormatValue((MidLowMean + HighMean) / 2, NumberFormat), ZeroPad, ValueFormatter.FormatValue((MidLowMean + HighMean) / 2 - (LowMean + MidHighMean) / 2, NumberFormat), ZeroPad, ValueFormatter.FormatValue((LowMean + MidHighMean + MidLowMean + HighMean) / 4, NumberFormat), ZeroPad, Writer)
                     ReportPrinter.WriteBlankLine(Writer)
                 End If
 

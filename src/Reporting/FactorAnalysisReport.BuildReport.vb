@@ -104,9 +104,9 @@ Partial Friend NotInheritable Class FactorAnalysisReport
                 'Underlines Heading
                 ReportPrinter.ApplyTabStops(Rulers(4), Document)
 
-                ReportPrinter.Invoke("", 0, "", 0, "", 0, Messages(28), 0, Messages(29), 0, Document)
+                ReportPrinter.WriteRow("", 0, "", 0, "", 0, Messages(28), 0, Messages(29), 0, Document)
                 'Column Headers
-                ReportPrinter.Invoke(Messages(30), 0, Messages(31), 0, Messages(34), 0, Messages(32), 0, Messages(33), 0, Document)
+                ReportPrinter.WriteRow(Messages(30), 0, Messages(31), 0, Messages(34), 0, Messages(32), 0, Messages(33), 0, Document)
                 ReportPrinter.ApplyFormatting(Document, 0, 0)
                 HeaderWritten = 1
             End If
@@ -122,7 +122,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
 
             'Get factor combinations.
             CellText = ColumnWriter.FormatFactor(Factors(VarIndex), FactorOptions, 0)
-            ReportPrinter.Invoke(SourceName, 0, CellText, 0, VarMeans(VarIndex), DecimalPlaces, VarianceSums(VarIndex), DecimalPlaces, CaseCount, DecimalPlaces, Document)
+            ReportPrinter.WriteRow(SourceName, 0, CellText, 0, VarMeans(VarIndex), DecimalPlaces, VarianceSums(VarIndex), DecimalPlaces, CaseCount, DecimalPlaces, Document)
 
             ' When the page is full and rows remain, the next row first writes a new heading. The
             ' last row never triggers a heading with nothing under it.

@@ -41,9 +41,9 @@ Partial Friend NotInheritable Class FactorAnalysisReport
                     Call ReportPrinter.ApplyTabStops(Rulers(2), Document)
 
                     ' Three heading lines of six columns each, matching the six row values.
-                    Call ReportPrinter.Invoke(Messages(39), 0, Messages(42), 0, Messages(38), 0, Messages(36), 0, Messages(46), 0, Messages(39), 0, Document)
-                    Call ReportPrinter.Invoke(Messages(40), 0, Messages(43), 0, Messages(49), 0, Messages(37), 0, Messages(37), 0, Messages(48), 0, Document)
-                    Call ReportPrinter.Invoke(Messages(41), 0, Messages(44), 0, Messages(45), 0, Messages(38), 0, Messages(38), 0, Messages(47), 0, Document)
+                    Call ReportPrinter.WriteRow(Messages(39), 0, Messages(42), 0, Messages(38), 0, Messages(36), 0, Messages(46), 0, Messages(39), 0, Document)
+                    Call ReportPrinter.WriteRow(Messages(40), 0, Messages(43), 0, Messages(49), 0, Messages(37), 0, Messages(37), 0, Messages(48), 0, Document)
+                    Call ReportPrinter.WriteRow(Messages(41), 0, Messages(44), 0, Messages(45), 0, Messages(38), 0, Messages(38), 0, Messages(47), 0, Document)
 
                     Call ReportPrinter.ApplyFormatting(Document, 0, 0)
                     HeaderWritten = 1
@@ -85,7 +85,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
                         RowValues(6) = ValueFormatter.FormatValue(ScaleRatio, StringTable.GetString(894553))
                         ' The index and labels take no decimals, and the three numeric columns
                         ' take DecimalPlaces.
-                        Call ReportPrinter.Invoke(RowValues(1), 0, RowValues(2), 0, RowValues(3), 0, RowValues(4), DecimalPlaces, RowValues(5), DecimalPlaces, RowValues(6), DecimalPlaces, Document)
+                        Call ReportPrinter.WriteRow(RowValues(1), 0, RowValues(2), 0, RowValues(3), 0, RowValues(4), DecimalPlaces, RowValues(5), DecimalPlaces, RowValues(6), DecimalPlaces, Document)
                     Case 2
                         RowValues(1) = RowIndex
                         RowValues(2) = LabelPrefix
@@ -93,7 +93,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
                         RowValues(4) = ValueFormatter.FormatValue(100 * Diff, StringTable.GetString(907501))
                         RowValues(5) = ValueFormatter.FormatValue(100 * SumA, StringTable.GetString(907501))
                         RowValues(6) = ValueFormatter.FormatValue(ScaleRatio, StringTable.GetString(894553))
-                        Call ReportPrinter.Invoke(RowValues(1), 0, RowValues(2), 0, RowValues(3), 0, RowValues(4), DecimalPlaces, RowValues(5), DecimalPlaces, RowValues(6), DecimalPlaces, Document)
+                        Call ReportPrinter.WriteRow(RowValues(1), 0, RowValues(2), 0, RowValues(3), 0, RowValues(4), DecimalPlaces, RowValues(5), DecimalPlaces, RowValues(6), DecimalPlaces, Document)
                     Case 3
                         RowValues(1) = RowIndex
                         RowValues(2) = XLabelPrefix
@@ -101,7 +101,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
                         RowValues(4) = ValueFormatter.FormatValue(100 * Diff2, StringTable.GetString(907501))
                         RowValues(5) = ValueFormatter.FormatValue(100 * SumB, StringTable.GetString(907501))
                         RowValues(6) = ValueFormatter.FormatValue(ScaleRatio, StringTable.GetString(894553))
-                        ReportPrinter.Invoke(
+                        ReportPrinter.WriteRow(
                          RowValues(1), 0, RowValues(2), 0,
                          RowValues(3), 0, RowValues(4),
                          DecimalPlaces, RowValues(5),
@@ -114,7 +114,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
                         RowValues(4) = ValueFormatter.FormatValue(100 * BucketRatio, StringTable.GetString(907501))
                         RowValues(5) = ValueFormatter.FormatValue(100 * SumY, StringTable.GetString(907501))
                         RowValues(6) = ValueFormatter.FormatValue(ScaleRatio, StringTable.GetString(894553))
-                        ReportPrinter.Invoke(
+                        ReportPrinter.WriteRow(
                          RowValues(1), 0, RowValues(2), 0,
                          RowValues(3), 0, RowValues(4),
                          DecimalPlaces, RowValues(5),

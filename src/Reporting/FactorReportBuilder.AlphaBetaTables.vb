@@ -55,7 +55,7 @@ Namespace Reporting
             Call ReportPrinter.WriteBlankLine(HeType)
             Call ReportPrinter.ApplyTabStops(Rulers(12), HeType)
             Call ReportPrinter.WriteCells(StringTable.GetString(929116), 0, StringTable.GetString(929187), 0, StringTable.GetString(929212), 0, StringTable.GetString(929305), 0, HeType)
-            Call ReportPrinter.Invoke(StringTable.GetString(796405), 0, StringTable.GetString(811864), 0, StringTable.GetString(929338), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, HeType)
+            Call ReportPrinter.WriteRow(StringTable.GetString(796405), 0, StringTable.GetString(811864), 0, StringTable.GetString(929338), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, HeType)
             ' Heading formatting is turned off before the table body is written.
             Call ReportPrinter.ApplyFormatting(HeType, 0, 0)
             SecondLabelText = StringTable.GetString(562005)
@@ -77,7 +77,7 @@ Namespace Reporting
                 Call ReportPrinter.WriteBlankLine(HeType)
                 Call ReportPrinter.ApplyTabStops(Rulers(12), HeType)
                 Call ReportPrinter.WriteCells(StringTable.GetString(929116), 0, StringTable.GetString(929187), 0, StringTable.GetString(929212), 0, StringTable.GetString(929305), 0, HeType)
-                Call ReportPrinter.Invoke(StringTable.GetString(796405), 0, StringTable.GetString(811864), 0, StringTable.GetString(929338), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, HeType)
+                Call ReportPrinter.WriteRow(StringTable.GetString(796405), 0, StringTable.GetString(811864), 0, StringTable.GetString(929338), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, HeType)
                 Call ReportPrinter.ApplyFormatting(HeType, 0, 0)
             End If
             ATitle = StringTable.GetString(1316049)
@@ -93,7 +93,7 @@ Namespace Reporting
                 Call ReportPrinter.WriteBlankLine(HeType)
                 Call ReportPrinter.ApplyTabStops(Rulers(12), HeType)
                 Call ReportPrinter.WriteCells(StringTable.GetString(929116), 0, StringTable.GetString(929187), 0, StringTable.GetString(929212), 0, StringTable.GetString(929305), 0, HeType)
-                Call ReportPrinter.Invoke(StringTable.GetString(796405), 0, StringTable.GetString(811864), 0, StringTable.GetString(929338), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, HeType)
+                Call ReportPrinter.WriteRow(StringTable.GetString(796405), 0, StringTable.GetString(811864), 0, StringTable.GetString(929338), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, HeType)
                 Call ReportPrinter.ApplyFormatting(HeType, 0, 0)
             End If
 
@@ -110,7 +110,7 @@ Namespace Reporting
                 Call ReportPrinter.WriteBlankLine(HeType)
                 Call ReportPrinter.ApplyTabStops(Rulers(12), HeType)
                 Call ReportPrinter.WriteCells(StringTable.GetString(929116), 0, StringTable.GetString(929187), 0, StringTable.GetString(929212), 0, StringTable.GetString(929305), 0, HeType)
-                Call ReportPrinter.Invoke(StringTable.GetString(796405), 0, StringTable.GetString(811864), 0, StringTable.GetString(929338), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, HeType)
+                Call ReportPrinter.WriteRow(StringTable.GetString(796405), 0, StringTable.GetString(811864), 0, StringTable.GetString(929338), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, HeType)
                 Call ReportPrinter.ApplyFormatting(HeType, 0, 0)
             End If
 

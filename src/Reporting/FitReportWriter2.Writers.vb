@@ -29,10 +29,10 @@ Partial Friend NotInheritable Class FitReportWriter2
         ReportPrinter.ApplyFormatting(_report, 0, 0)
         If lastModel > 0 Then ReportPrinter.WriteCells("Models", 0, lastModel, 0, _report)
         ReportPrinter.ApplyFormatting(_report, 1, 1)
-        ReportPrinter.Invoke("", 0, "Model", 0, "n", 0, "p", 0, "SSE", 0, "R²", 0, _report)
+        ReportPrinter.WriteRow("", 0, "Model", 0, "n", 0, "p", 0, "SSE", 0, "R²", 0, _report)
         ReportPrinter.ApplyFormatting(_report, 0, 0)
-        ReportPrinter.Invoke("Best", 0, fit.Mdl, 0, fit.FPT.NumNmObs, 0, fit.FPT.NumParms, 0, ValueFormatter.FormatValue(fit.FPT.SSError, fit.FmtSS), 0, ValueFormatter.FormatValue(fit.R2, fit.FmtR2), 0, _report)
-        ReportPrinter.Invoke("Initial", 0, initFit.Mdl, 0, initFit.FPT.NumNmObs, 0, initFit.FPT.NumParms, 0, ValueFormatter.FormatValue(initFit.FPT.SSError, initFit.FmtSS), 0, ValueFormatter.FormatValue(initFit.R2, initFit.FmtR2), 0, _report)
+        ReportPrinter.WriteRow("Best", 0, fit.Mdl, 0, fit.FPT.NumNmObs, 0, fit.FPT.NumParms, 0, ValueFormatter.FormatValue(fit.FPT.SSError, fit.FmtSS), 0, ValueFormatter.FormatValue(fit.R2, fit.FmtR2), 0, _report)
+        ReportPrinter.WriteRow("Initial", 0, initFit.Mdl, 0, initFit.FPT.NumNmObs, 0, initFit.FPT.NumParms, 0, ValueFormatter.FormatValue(initFit.FPT.SSError, initFit.FmtSS), 0, ValueFormatter.FormatValue(initFit.R2, initFit.FmtR2), 0, _report)
         ReportPrinter.WriteBlankLine(_report)
     End Sub
 
@@ -71,10 +71,10 @@ Partial Friend NotInheritable Class FitReportWriter2
         If lastModel = 0 OrElse fits(best).ShowSearch = 0 Then Exit Sub
         ReportSettings.PageLayout.OutputWidth = 13
         StartSection("Models", New Double() {0.0#, 0.5, 0.6, 4.0#, 1.6, 1.2, 1.2, 0.4})
-        ReportPrinter.Invoke("No", 0, "Model", 0, "SSE", 0, "R²", 0, "R² (Initial)", 0, "", 0, _report)
+        ReportPrinter.WriteRow("No", 0, "Model", 0, "SSE", 0, "R²", 0, "R² (Initial)", 0, "", 0, _report)
         ReportPrinter.ApplyFormatting(_report, 0, 0)
         For m As Integer = 1 To lastModel
-            ReportPrinter.Invoke(m, 0, fits(m).Mdl, 0, ValueFormatter.FormatValue(fits(m).FPT.SSError, fits(m).FmtSS), 0,
+            ReportPrinter.WriteRow(m, 0, fits(m).Mdl, 0, ValueFormatter.FormatValue(fits(m).FPT.SSError, fits(m).FmtSS), 0,
                 ValueFormatter.FormatValue(fits(m).R2, fits(m).FmtR2), 0, ValueFormatter.FormatValue(initFits(m).R2, fits(m).FmtR2), 0, If(m = best, "*", ""), 0, _report)
         Next m
         ReportPrinter.WriteBlankLine(_report)

@@ -64,7 +64,7 @@ Partial Friend NotInheritable Class GridBuilder
         ReportPrinter.WriteSectionTitle(Labels(If(_outputMode = 1, 7, 18)), 0, Header)
         ReportPrinter.ApplyTabStops(_rulers(7), Header)
         If _outputMode = 1 Then
-            ReportPrinter.Invoke("", 0, "", 0, "R2", 0, "F", 0, "P", 0, "R2(X)", 0, Header)
+            ReportPrinter.WriteRow("", 0, "", 0, "R2", 0, "F", 0, "P", 0, "R2(X)", 0, Header)
         Else
             ReportPrinter.WriteRow("", 0, "", 0, "", 0, "R2", 0, "F", 0, "P", 0, "Lambda", 0, Header)
         End If

@@ -86,7 +86,7 @@ Partial Friend NotInheritable Class GridBuilder
 						End If
 						_linesOnPage = _linesOnPage + 1
 
-						ReportPrinter.Invoke( _
+						ReportPrinter.WriteRow( _
 							Labels(23), _
 							0, _
 							RowNames(_sectionIndex), _
@@ -174,7 +174,7 @@ Partial Friend NotInheritable Class GridBuilder
 					End If
 					_linesOnPage = _linesOnPage + 1
 
-					ReportPrinter.Invoke( _
+					ReportPrinter.WriteRow( _
 						Labels(24), _
 						0, _
 						RowNames(_sectionIndex), _

@@ -95,8 +95,8 @@ Friend NotInheritable Partial Class GroupTableBuilder
                     ReportPrinter.WriteBlankLine(_sheet)
                     ReportPrinter.SetRulerSevenTabStops(_rulers(2), 8, 0.5, 1.7, 3.4, 4.3, 5, 5.2, 6.1, 6.8, 0, 0, 1, 1, 1, 1, 1, 1)
                     ReportPrinter.ApplyTabStops(_rulers(2), _sheet)
-                    ReportPrinter.Invoke(StringTable.GetString(519933), 0, StringTable.GetString(808031), 0, StringTable.GetString(201047), 0, "", 0, StringTable.GetString(799954), 0, _sheet)
-                    ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(340341), 0, StringTable.GetString(821983), 0, StringTable.GetString(188752), 0, StringTable.GetString(799963), 0, _sheet)
+                    ReportPrinter.WriteRow(StringTable.GetString(519933), 0, StringTable.GetString(808031), 0, StringTable.GetString(201047), 0, "", 0, StringTable.GetString(799954), 0, _sheet)
+                    ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(340341), 0, StringTable.GetString(821983), 0, StringTable.GetString(188752), 0, StringTable.GetString(799963), 0, _sheet)
                     ReportPrinter.ApplyFormatting(_sheet, 0, 0)
                     _firstPass = 0
                 End If
@@ -108,7 +108,7 @@ Friend NotInheritable Partial Class GroupTableBuilder
                 _rowValues(3) = ValueFormatter.FormatValue(CellStyles(GroupRowIndex, FirstRow).Value, FormatPattern)
                 _rowValues(4) = ValueFormatter.FormatValue(CellStyles(GroupRowIndex, FirstRow).Statistic, FormatPattern)
                 _rowValues(5) = ValueFormatter.FormatValue(CellStyles(GroupRowIndex, FirstRow).Probability, FormatPattern)
-                ReportPrinter.Invoke(_rowValues(1), _columnSpacing, _rowValues(2), _columnSpacing, _rowValues(3), _columnSpacing, _rowValues(4), _columnSpacing, _rowValues(5), _columnSpacing, _sheet)
+                ReportPrinter.WriteRow(_rowValues(1), _columnSpacing, _rowValues(2), _columnSpacing, _rowValues(3), _columnSpacing, _rowValues(4), _columnSpacing, _rowValues(5), _columnSpacing, _sheet)
                 If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit And ColumnWidth < _options.NumGroups * (_options.NumGroups - 1) \ 2 Then
                     ReportSettings.PageLayout.PageBreakFlag = -1
                     _firstPass = 1

@@ -19,8 +19,8 @@ Namespace Reporting
             Call ReportPrinter.ApplyTabStops(_rulers(2), _sheet)
             Call ReportPrinter.WriteBlankLine(_sheet)
             Call ReportPrinter.WriteCells(StringTable.GetString(958769), 0, _sheet)
-            Call ReportPrinter.Invoke(StringTable.GetString(797620), 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, StringTable.GetString(799954), 0, StringTable.GetString(796544), 0, _sheet)
-            Call ReportPrinter.Invoke(StringTable.GetString(1018099), 0, StringTable.GetString(437238), 0, StringTable.GetString(340278), 0, StringTable.GetString(799963), 0, StringTable.GetString(1279846), 0, _sheet)
+            Call ReportPrinter.WriteRow(StringTable.GetString(797620), 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, StringTable.GetString(799954), 0, StringTable.GetString(796544), 0, _sheet)
+            Call ReportPrinter.WriteRow(StringTable.GetString(1018099), 0, StringTable.GetString(437238), 0, StringTable.GetString(340278), 0, StringTable.GetString(799963), 0, StringTable.GetString(1279846), 0, _sheet)
             Call ReportPrinter.ApplyFormatting(_sheet, 0, 0)
 
             ' ReDim without Preserve clears the previous row. Slot 0 stays unused; slots 1 to 5
@@ -39,7 +39,7 @@ Namespace Reporting
             End If
             ' The two label columns have no spacing; the statistic, probability and decision
             ' columns use _columnSpacing.
-            Call ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), _columnSpacing, _rowValues(4), _columnSpacing, _rowValues(5), _columnSpacing, _sheet)
+            Call ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), _columnSpacing, _rowValues(4), _columnSpacing, _rowValues(5), _columnSpacing, _sheet)
 
             ReDim _rowValues(5)
             _rowValues(1) = StringTable.GetString(1279951)
@@ -51,7 +51,7 @@ Namespace Reporting
             Else
                 _rowValues(5) = StringTable.GetString(199621)
             End If
-            Call ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), _columnSpacing, _rowValues(4), _columnSpacing, _rowValues(5), _columnSpacing, _sheet)
+            Call ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), _columnSpacing, _rowValues(4), _columnSpacing, _rowValues(5), _columnSpacing, _sheet)
 
             ReDim _rowValues(5)
             _rowValues(1) = StringTable.GetString(1280029)
@@ -63,7 +63,7 @@ Namespace Reporting
             Else
                 _rowValues(5) = StringTable.GetString(199621)
             End If
-            Call ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), _columnSpacing, _rowValues(4), _columnSpacing, _rowValues(5), _columnSpacing, _sheet)
+            Call ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), _columnSpacing, _rowValues(4), _columnSpacing, _rowValues(5), _columnSpacing, _sheet)
             Call ReportPrinter.WriteBlankLine(_sheet)
             ' The notes are written only when ShowNotes is set, which is also what adds the extra
             ' width.

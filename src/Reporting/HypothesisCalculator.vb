@@ -19,7 +19,7 @@ Module HypothesisCalculator
             probText = ValueFormatter.FormatValue(probability, probFormat)
             decision = If(probability <= alpha, rejectText, acceptText)
         End If
-        ReportPrinter.Invoke(label, 0, hypothesis, 0, "", 0, probText, 0, decision, 0, report)
+        ReportPrinter.WriteRow(label, 0, hypothesis, 0, "", 0, probText, 0, decision, 0, report)
     End Sub
 
     ''' <summary>

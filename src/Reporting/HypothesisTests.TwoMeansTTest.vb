@@ -283,7 +283,7 @@ Partial Module HypothesisTests
                 temp(5) = ValueFormatter.FormatValue(BootData.UCL(j), ColHead)
             End If
 
-            ReportPrinter.Invoke(temp(1), 0, temp(2), rows, temp(3), rows, temp(4), rows, temp(5), rows, whichone)
+            ReportPrinter.WriteRow(temp(1), 0, temp(2), rows, temp(3), rows, temp(4), rows, temp(5), rows, whichone)
 
         Next j
 
@@ -354,7 +354,7 @@ Partial Module HypothesisTests
             End If
 
 
-            ReportPrinter.Invoke(temp(1), 0, temp(2), rows, temp(3), rows, temp(4), rows, temp(5), rows, whichone)
+            ReportPrinter.WriteRow(temp(1), 0, temp(2), rows, temp(3), rows, temp(4), rows, temp(5), rows, whichone)
 
 
         Next j

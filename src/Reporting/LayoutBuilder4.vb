@@ -195,7 +195,7 @@ Friend NotInheritable Class LayoutBuilder4
 			ReportPrinter.WriteBlankLine(ParagraphFormat)
 			ReportPrinter.WriteCells(StringTable.GetString(1006097), 0, StringTable.GetString(1006106), 0, ParagraphFormat)
 			ReportPrinter.ApplyTabStops(StyleSlots(15), ParagraphFormat)
-			ReportPrinter.Invoke(StringTable.GetString(852012), 0, StringTable.GetString(1006183), 0, "", 0, StringTable.GetString(1006200), 0, "", 0, StringTable.GetString(553682), 0, ParagraphFormat)
+			ReportPrinter.WriteRow(StringTable.GetString(852012), 0, StringTable.GetString(1006183), 0, "", 0, StringTable.GetString(1006200), 0, "", 0, StringTable.GetString(553682), 0, ParagraphFormat)
 			ReportPrinter.ApplyFormatting(ParagraphFormat, 0, 0)
 
 			' ReDim clears the values left by any earlier table. Slot 0 is never printed, and slot
@@ -207,21 +207,21 @@ Friend NotInheritable Class LayoutBuilder4
 			cellValues(4) = Stats.Count12
 			cellValues(5) = StringTable.GetString(1006224)
 			cellValues(6) = Stats.Row1Total
-			ReportPrinter.Invoke(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
+			ReportPrinter.WriteRow(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
 			cellValues(1) = StringTable.GetString(1006200)
 			cellValues(2) = Stats.Count21
 			cellValues(3) = StringTable.GetString(949562)
 			cellValues(4) = Stats.Count22
 			cellValues(5) = StringTable.GetString(1006231)
 			cellValues(6) = Stats.Row2Total
-			ReportPrinter.Invoke(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
+			ReportPrinter.WriteRow(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
 			cellValues(1) = StringTable.GetString(553682)
 			cellValues(2) = Stats.Col1Total
 			cellValues(3) = ""
 			cellValues(4) = Stats.Col2Total
 			cellValues(5) = ""
 			cellValues(6) = Stats.GrandTotal
-			' Only the totals row fills a seventh cell, so this Invoke call passes one more pair
+			' Only the totals row fills a seventh cell, so this WriteRow call passes one more pair
 			' than the two before it.
 			cellValues(7) = StringTable.GetString(936057)
 			ReportPrinter.WriteRow(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, cellValues(7), CellFormat, ParagraphFormat)
@@ -366,7 +366,7 @@ Friend NotInheritable Class LayoutBuilder4
 			ReportPrinter.ApplyTabStops(StyleSlots(17), ParagraphFormat)
 			ReportPrinter.WriteCells("", 0, StringTable.GetString(1006299) & ConfidenceLevelText & StringTable.GetString(1006318), 0, ParagraphFormat)
 			ReportPrinter.ApplyTabStops(StyleSlots(16), ParagraphFormat)
-			ReportPrinter.Invoke(StringTable.GetString(1006349), 0, StringTable.GetString(340963), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, StringTable.GetString(1006364), 0, StringTable.GetString(840340), 0, ParagraphFormat)
+			ReportPrinter.WriteRow(StringTable.GetString(1006349), 0, StringTable.GetString(340963), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, StringTable.GetString(1006364), 0, StringTable.GetString(840340), 0, ParagraphFormat)
 			ReportPrinter.ApplyFormatting(ParagraphFormat, 0, 0)
 
 			' Each statistics row has six cells: label, estimate, lower limit, upper limit,
@@ -380,7 +380,7 @@ Friend NotInheritable Class LayoutBuilder4
 			' The last column shows the counts the estimate rests on. Sensitivity uses
 			' TruePositiveCount and Row1Total, joined by string 352894.
 			cellValues(6) = Stats.TruePositiveCount & StringTable.GetString(352894) & Stats.Row1Total
-			ReportPrinter.Invoke(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
+			ReportPrinter.WriteRow(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
 
 			ReDim cellValues(6)
 			cellValues(1) = StringTable.GetString(1006437)
@@ -389,7 +389,7 @@ Friend NotInheritable Class LayoutBuilder4
 			cellValues(4) = ValueFormatter.FormatValue(Stats.Specificity.Upper, ValueFormat)
 			cellValues(5) = StringTable.GetString(1006472)
 			cellValues(6) = Stats.TrueNegativeCount & StringTable.GetString(352894) & Stats.Row2Total
-			ReportPrinter.Invoke(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
+			ReportPrinter.WriteRow(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
 
 			ReDim cellValues(6)
 			cellValues(1) = StringTable.GetString(1006495)
@@ -400,7 +400,7 @@ Friend NotInheritable Class LayoutBuilder4
 			' The Youden index has no limits. Its formula column shows sensitivity and specificity
 			' to six decimals.
 			cellValues(6) = ValueFormatter.FormatValue(Stats.Sensitivity.Value, FormatDec6) & StringTable.GetString(339469) & ValueFormatter.FormatValue(Stats.Specificity.Value, FormatDec6)
-			ReportPrinter.Invoke(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
+			ReportPrinter.WriteRow(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
 
 			ReDim cellValues(6)
 			cellValues(1) = StringTable.GetString(1006565)
@@ -409,7 +409,7 @@ Friend NotInheritable Class LayoutBuilder4
 			cellValues(4) = ValueFormatter.FormatValue(Stats.FalseNegativeRate.Upper, ValueFormat)
 			cellValues(5) = StringTable.GetString(1006604)
 			cellValues(6) = Stats.FalseNegativeCount & StringTable.GetString(352894) & Stats.Row1Total
-			ReportPrinter.Invoke(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
+			ReportPrinter.WriteRow(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
 
 			ReDim cellValues(6)
 			cellValues(1) = StringTable.GetString(1006627)
@@ -418,7 +418,7 @@ Friend NotInheritable Class LayoutBuilder4
 			cellValues(4) = ValueFormatter.FormatValue(Stats.FalsePositiveRate.Upper, ValueFormat)
 			cellValues(5) = StringTable.GetString(1006666)
 			cellValues(6) = Stats.FalsePositiveCount & StringTable.GetString(352894) & Stats.Row2Total
-			ReportPrinter.Invoke(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
+			ReportPrinter.WriteRow(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
 
 			ReDim cellValues(6)
 			cellValues(1) = StringTable.GetString(1006689)
@@ -429,7 +429,7 @@ Friend NotInheritable Class LayoutBuilder4
 			' Predictive values use column totals as denominators, whereas sensitivity and
 			' specificity use row totals.
 			cellValues(6) = Stats.TruePositiveCount & StringTable.GetString(352894) & Stats.Col1Total
-			ReportPrinter.Invoke(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
+			ReportPrinter.WriteRow(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
 
 			' The prevalence-adjusted row appears only when prevalence is on. It carries a point
 			' value but no limits or counts.
@@ -452,7 +452,7 @@ Friend NotInheritable Class LayoutBuilder4
 				cellValues(4) = ""
 				cellValues(5) = StringTable.GetString(1006816)
 				cellValues(6) = ""
-				ReportPrinter.Invoke(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
+				ReportPrinter.WriteRow(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
 			End If
 
 			ReDim cellValues(6)
@@ -462,7 +462,7 @@ Friend NotInheritable Class LayoutBuilder4
 			cellValues(4) = ValueFormatter.FormatValue(Stats.NegativePredictive.Upper, ValueFormat)
 			cellValues(5) = StringTable.GetString(1006894)
 			cellValues(6) = Stats.TrueNegativeCount & StringTable.GetString(352894) & Stats.Col2Total
-			ReportPrinter.Invoke(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
+			ReportPrinter.WriteRow(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
 
 			If Not (UsePrevalence = 0) Then
 				ReDim cellValues(6)
@@ -481,7 +481,7 @@ Friend NotInheritable Class LayoutBuilder4
 				cellValues(4) = ""
 				cellValues(5) = StringTable.GetString(1006816)
 				cellValues(6) = ""
-				ReportPrinter.Invoke(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
+				ReportPrinter.WriteRow(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
 			End If
 
 			ReDim cellValues(6)
@@ -491,7 +491,7 @@ Friend NotInheritable Class LayoutBuilder4
 			cellValues(4) = ValueFormatter.FormatValue(Stats.FalseOmissionRate.Upper, ValueFormat)
 			cellValues(5) = StringTable.GetString(1007009)
 			cellValues(6) = Stats.FalseNegativeCount & StringTable.GetString(352894) & Stats.Col2Total
-			ReportPrinter.Invoke(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
+			ReportPrinter.WriteRow(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
 
 			ReDim cellValues(6)
 			cellValues(1) = StringTable.GetString(1007032)
@@ -500,7 +500,7 @@ Friend NotInheritable Class LayoutBuilder4
 			cellValues(4) = ValueFormatter.FormatValue(Stats.FalseDiscoveryRate.Upper, ValueFormat)
 			cellValues(5) = StringTable.GetString(1007073)
 			cellValues(6) = Stats.FalsePositiveCount & StringTable.GetString(352894) & Stats.Col1Total
-			ReportPrinter.Invoke(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
+			ReportPrinter.WriteRow(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
 
 			ReDim cellValues(6)
 			cellValues(1) = StringTable.GetString(1007096)
@@ -509,7 +509,7 @@ Friend NotInheritable Class LayoutBuilder4
 			cellValues(4) = ValueFormatter.FormatValue(Stats.PrevalenceRate.Upper, ValueFormat)
 			cellValues(5) = StringTable.GetString(1007119)
 			cellValues(6) = Stats.Row1Total & StringTable.GetString(352894) & Stats.GrandTotal
-			ReportPrinter.Invoke(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
+			ReportPrinter.WriteRow(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
 
 			ReDim cellValues(6)
 			cellValues(1) = StringTable.GetString(1007142)
@@ -518,7 +518,7 @@ Friend NotInheritable Class LayoutBuilder4
 			cellValues(4) = ValueFormatter.FormatValue(Stats.Accuracy.Upper, ValueFormat)
 			cellValues(5) = StringTable.GetString(1007195)
 			cellValues(6) = Stats.CorrectCount & StringTable.GetString(352894) & Stats.GrandTotal
-			ReportPrinter.Invoke(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
+			ReportPrinter.WriteRow(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
 
 			ReDim cellValues(6)
 			cellValues(1) = StringTable.GetString(1007218)
@@ -527,7 +527,7 @@ Friend NotInheritable Class LayoutBuilder4
 			cellValues(4) = ValueFormatter.FormatValue(Stats.ErrorRate.Upper, ValueFormat)
 			cellValues(5) = StringTable.GetString(1007275)
 			cellValues(6) = Stats.IncorrectCount & StringTable.GetString(352894) & Stats.GrandTotal
-			ReportPrinter.Invoke(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
+			ReportPrinter.WriteRow(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
 
 			ReDim cellValues(6)
 			cellValues(1) = StringTable.GetString(1007298)
@@ -543,7 +543,7 @@ Friend NotInheritable Class LayoutBuilder4
 				cellValues(5) = StringTable.GetString(1007305)
 				cellValues(6) = ValueFormatter.FormatValue(Stats.Sensitivity.Value, FormatDec6) & StringTable.GetString(352894) & ValueFormatter.FormatValue(Stats.FalsePositiveRate.Value, FormatDec6)
 			End If
-			ReportPrinter.Invoke(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
+			ReportPrinter.WriteRow(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
 
 			ReDim cellValues(6)
 			cellValues(1) = StringTable.GetString(1007324)
@@ -557,7 +557,7 @@ Friend NotInheritable Class LayoutBuilder4
 				cellValues(5) = StringTable.GetString(1007331)
 				cellValues(6) = ValueFormatter.FormatValue(Stats.FalseNegativeRate.Value, FormatDec6) & StringTable.GetString(352894) & ValueFormatter.FormatValue(Stats.Specificity.Value, FormatDec6)
 			End If
-			ReportPrinter.Invoke(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
+			ReportPrinter.WriteRow(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
 
 			ReDim cellValues(6)
 			cellValues(1) = StringTable.GetString(1007350)
@@ -587,7 +587,7 @@ Friend NotInheritable Class LayoutBuilder4
 				cellValues(5) = StringTable.GetString(1006816)
 				cellValues(6) = ""
 			End If
-			ReportPrinter.Invoke(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
+			ReportPrinter.WriteRow(cellValues(1), 0, cellValues(2), CellFormat, cellValues(3), CellFormat, cellValues(4), CellFormat, cellValues(5), CellFormat, cellValues(6), CellFormat, ParagraphFormat)
 			ReportPrinter.WriteBlankLine(ParagraphFormat)
 
 			' When each flag is 0 or 1, the sum is 4 only when all four tables are shown. In that

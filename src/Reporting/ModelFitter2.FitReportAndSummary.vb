@@ -50,7 +50,7 @@ Partial Friend NotInheritable Class ModelFitter2
                 ' Confidence level as a percentage, e.g. Alpha 0.05 gives 100 × 0.95 = 95.
                 SummaryText = Format((100.0# * (1.0# - FitParameters.FPT.Alpha)), StringTable.GetString(896481)) & StringTable.GetString(29085)
 
-                ReportPrinter.Invoke(Messages(27), 0, "", 0, "", 0, Messages(26), 0, (Messages(29) & StringTable.GetString(50054) & SummaryText), 0, (Messages(35) & StringTable.GetString(50054) & SummaryText), 0, ReportWriter)
+                ReportPrinter.WriteRow(Messages(27), 0, "", 0, "", 0, Messages(26), 0, (Messages(29) & StringTable.GetString(50054) & SummaryText), 0, (Messages(35) & StringTable.GetString(50054) & SummaryText), 0, ReportWriter)
 
                 ReportPrinter.WriteRow(Messages(28), 0, ReportSettings.Columns(ParamRowCount), 0, ReportSettings.Columns(ModelIndex), 0, Messages(34), 0, Messages(34), 0, Messages(34), 0, Messages(33), 0, ReportWriter)
 

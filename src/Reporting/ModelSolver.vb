@@ -314,10 +314,10 @@ Namespace Reporting
 					ReportPrinter.WriteBlankLine(Me._header)
 
 					ReportPrinter.ApplyTabStops(Me._rulers(3), Me._header)
-					ReportPrinter.Invoke("", 0, Me._labels(14), 0, Me._labels(15), 0, Me._labels(18), 0, Me._labels(19), 0, Me._header)
+					ReportPrinter.WriteRow("", 0, Me._labels(14), 0, Me._labels(15), 0, Me._labels(18), 0, Me._labels(19), 0, Me._header)
 
 					ReportPrinter.ApplyTabStops(Me._rulers(4), Me._header)
-					ReportPrinter.Invoke(Me._labels(16), 0, Me._labels(17), 0, StringTable.GetString(352851), 0, StringTable.GetString(42260), 0, StringTable.GetString(352845), 0, StringTable.GetString(554423), 0, StringTable.GetString(352848), 0, Me._labels(20), 0, Me._labels(21), 0, Me._header)
+					ReportPrinter.WriteRow(Me._labels(16), 0, Me._labels(17), 0, StringTable.GetString(352851), 0, StringTable.GetString(42260), 0, StringTable.GetString(352845), 0, StringTable.GetString(554423), 0, StringTable.GetString(352848), 0, Me._labels(20), 0, Me._labels(21), 0, Me._header)
 
 					ReportPrinter.ApplyFormatting(Me._header, 0, 0)
 					ReportPrinter.AddSectionEntry(144, 13, Me._sectionCount, Me._sections)
@@ -363,7 +363,7 @@ Namespace Reporting
 				'* Put Design Name On Line End *
 				'*******************************
 
-				ReportPrinter.Invoke(Me._rowValues(1), Me._decimals, Me._rowValues(2), Me._decimals, Me._rowValues(7), 0, Me._rowValues(3), 0, Me._rowValues(4), 0, Me._rowValues(5), 0, Me._rowValues(6), 0, Me._rowValues(8), Me._decimals, Me._rowValues(9), 0, Me._header)
+				ReportPrinter.WriteRow(Me._rowValues(1), Me._decimals, Me._rowValues(2), Me._decimals, Me._rowValues(7), 0, Me._rowValues(3), 0, Me._rowValues(4), 0, Me._rowValues(5), 0, Me._rowValues(6), 0, Me._rowValues(8), Me._decimals, Me._rowValues(9), 0, Me._header)
 
 				Me._printedCount = Me._printedCount + 1 'increment counter
 				If Me._printedCount >= Me._maxModels Then 'enough models printed

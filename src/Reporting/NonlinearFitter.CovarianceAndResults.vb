@@ -101,8 +101,8 @@ Namespace Reporting
       ReportPrinter.ApplyFormatting(ReportSection, 0, 0)
       ReportPrinter.ApplyTabStops(RulerList(2), ReportSection)
       ReportPrinter.ApplyFormatting(ReportSection, 1, 1)
-      ReportPrinter.Invoke(ReportPhrases(27), 0, ReportPhrases(53), 0, ReportPhrases(19), 0, ReportPhrases(29), 0, ReportPhrases(35), 0, ReportSection)
-      ReportPrinter.Invoke(ReportPhrases(28), 0, ReportSettings.Columns(TargetVarNo), 0, ReportSettings.Columns(TargetVarNo), 0, SpareText08, 0, SpareText08, 0, ReportPhrases(33), 0, ReportSection)
+      ReportPrinter.WriteRow(ReportPhrases(27), 0, ReportPhrases(53), 0, ReportPhrases(19), 0, ReportPhrases(29), 0, ReportPhrases(35), 0, ReportSection)
+      ReportPrinter.WriteRow(ReportPhrases(28), 0, ReportSettings.Columns(TargetVarNo), 0, ReportSettings.Columns(TargetVarNo), 0, SpareText08, 0, SpareText08, 0, ReportPhrases(33), 0, ReportSection)
       ReportPrinter.ApplyFormatting(ReportSection, 0, 0)
     End Sub
 
@@ -135,7 +135,7 @@ Namespace Reporting
           LowerLimit = -1.7E+308
         End If
 
-        ReportPrinter.Invoke(ObservationIndex, 0, ResultValues(ObservationIndex), FormatFlag, SpareValue04, FormatFlag, LowerLimit, FormatFlag, UpperLimit, FormatFlag, YValues(ObservationIndex), FormatFlag, ReportSection)
+        ReportPrinter.WriteRow(ObservationIndex, 0, ResultValues(ObservationIndex), FormatFlag, SpareValue04, FormatFlag, LowerLimit, FormatFlag, UpperLimit, FormatFlag, YValues(ObservationIndex), FormatFlag, ReportSection)
 
         ' Once the page limit is reached, the header is written again before the next row.
         If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit Then

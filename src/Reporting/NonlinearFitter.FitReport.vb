@@ -25,9 +25,9 @@ Partial Friend NotInheritable Class NonlinearFitter
 		VariableNameList(0) = Trim(VariableNameList(0)) ' remove blanks from name
 		ReportPrinter.ApplyTabStops(RulerList(7), ReportSection)
 		ReportPrinter.ApplyFormatting(ReportSection, 1, 1)
-		ReportPrinter.Invoke(ReportPhrases(8), 0, ReportPhrases(8), 0, ReportPhrases(10), 0, ReportPhrases(29), 0, ReportPhrases(35), 0, ReportSection)
+		ReportPrinter.WriteRow(ReportPhrases(8), 0, ReportPhrases(8), 0, ReportPhrases(10), 0, ReportPhrases(29), 0, ReportPhrases(35), 0, ReportSection)
 		' With ConfidenceLevel 0.05 the lower and upper limit headers both show 95.
-		ReportPrinter.Invoke(ReportPhrases(12), 0, ReportPhrases(9), 0, ReportPhrases(11), 0, Format(100 * (1 - ConfidenceLevel), "") & StringTable.GetString(912713), 0, Format(100 * (1 - ConfidenceLevel), "") & StringTable.GetString(912713), 0, ReportSection)
+		ReportPrinter.WriteRow(ReportPhrases(12), 0, ReportPhrases(9), 0, ReportPhrases(11), 0, Format(100 * (1 - ConfidenceLevel), "") & StringTable.GetString(912713), 0, Format(100 * (1 - ConfidenceLevel), "") & StringTable.GetString(912713), 0, ReportSection)
 		ReportPrinter.ApplyFormatting(ReportSection, 0, 0)
 		For ColumnIndex = 1 To ParameterCount
 			' The fresh array resets both limits to Nothing for every parameter, so when
@@ -40,7 +40,7 @@ Partial Friend NotInheritable Class NonlinearFitter
 				RowValues(1) = CurrentEstimates(ColumnIndex) - ConfidenceHalfWidth * JacobianColumn(ColumnIndex)
 				RowValues(2) = CurrentEstimates(ColumnIndex) + ConfidenceHalfWidth * JacobianColumn(ColumnIndex)
 			End If
-			ReportPrinter.Invoke(VariableNameList(ColumnIndex), 0, CurrentEstimates(ColumnIndex), FormatFlag, JacobianColumn(ColumnIndex), FormatFlag, RowValues(1), FormatFlag, RowValues(2), FormatFlag, ReportSection)
+			ReportPrinter.WriteRow(VariableNameList(ColumnIndex), 0, CurrentEstimates(ColumnIndex), FormatFlag, JacobianColumn(ColumnIndex), FormatFlag, RowValues(1), FormatFlag, RowValues(2), FormatFlag, ReportSection)
 		Next ColumnIndex
 
 		ReportPrinter.WriteBlankLine(ReportSection)

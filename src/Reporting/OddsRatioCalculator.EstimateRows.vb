@@ -15,7 +15,7 @@ Partial Module OddsRatioCalculator
         cells(4) = ValueFormatter.FormatValue(options.Group1Value3, options.CountFmt)
         cells(5) = ValueFormatter.FormatValue(options.Group1Estimate, options.EstimateFmt)
         ' The label column is passed a width of 0, and the value columns use the caller's width.
-        ReportPrinter.Invoke(cells(1), 0, cells(2), width, cells(3), width, cells(4), width, cells(5), width, header)
+        ReportPrinter.WriteRow(cells(1), 0, cells(2), width, cells(3), width, cells(4), width, cells(5), width, header)
 
         ' ReDim discards the group 1 values, so every cell of the second row is set fresh.
         ReDim cells(5)
@@ -24,7 +24,7 @@ Partial Module OddsRatioCalculator
         cells(3) = ValueFormatter.FormatValue(options.Group2Value2, options.CountFmt)
         cells(4) = ValueFormatter.FormatValue(options.Group2Value3, options.CountFmt)
         cells(5) = ValueFormatter.FormatValue(options.Group2Estimate, options.EstimateFmt)
-        ReportPrinter.Invoke(cells(1), 0, cells(2), width, cells(3), width, cells(4), width, cells(5), width, header)
+        ReportPrinter.WriteRow(cells(1), 0, cells(2), width, cells(3), width, cells(4), width, cells(5), width, header)
 
         ' Difference row
         ReDim cells(7)
@@ -50,7 +50,7 @@ Partial Module OddsRatioCalculator
         cells(3) = ValueFormatter.FormatValue(options.Group1Value2, options.CountFmt)
         cells(4) = ValueFormatter.FormatValue(options.Group1Value3, options.CountFmt)
         cells(5) = ValueFormatter.FormatValue(options.Group1Estimate, options.EstimateFmt)
-        ReportPrinter.Invoke(cells(1), 0, cells(2), width, cells(3), width, cells(4), width, cells(5), width, header)
+        ReportPrinter.WriteRow(cells(1), 0, cells(2), width, cells(3), width, cells(4), width, cells(5), width, header)
 
         ReDim cells(5)
         cells(1) = options.Group2Label
@@ -58,7 +58,7 @@ Partial Module OddsRatioCalculator
         cells(3) = ValueFormatter.FormatValue(options.Group2Value2, options.CountFmt)
         cells(4) = ValueFormatter.FormatValue(options.Group2Value3, options.CountFmt)
         cells(5) = ValueFormatter.FormatValue(options.Group2Estimate, options.EstimateFmt)
-        ReportPrinter.Invoke(cells(1), 0, cells(2), width, cells(3), width, cells(4), width, cells(5), width, header)
+        ReportPrinter.WriteRow(cells(1), 0, cells(2), width, cells(3), width, cells(4), width, cells(5), width, header)
 
         ' Difference row
         ReDim cells(7)

@@ -80,7 +80,7 @@ Partial Module OddsRatioCalculator
                                    vTypeDB _
                                    )
 
-        ' The lower ruler must be applied before the two Invoke rows, which are laid out against
+        ' The lower ruler must be applied before the two WriteRow rows, which are laid out against
         ' it rather than the upper ruler.
         Call ReportPrinter.ApplyTabStops(vRuleBas, vTypeDB)
 
@@ -88,14 +88,14 @@ Partial Module OddsRatioCalculator
         ' fourth cell, and both rows keep the same cell count so they stay aligned with vRuleBas.
         Select Case vTypeHe
             Case 0
-                Call ReportPrinter.Invoke( _
+                Call ReportPrinter.WriteRow( _
                                    StringTable.GetString(1203120), 0, StringTable.GetString(119935), 0, _
                                    StringTable.GetString(119935), 0, _
                                    StringTable.GetString(808044), 0, _
                                    StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _
                                    vTypeDB _
                                     )
-                Call ReportPrinter.Invoke( _
+                Call ReportPrinter.WriteRow( _
                                    StringTable.GetString(1203151), 0, StringTable.GetString(1194650), 0, _
                                    StringTable.GetString(1194655), 0, _
                                    StringTable.GetString(1203182), 0, _
@@ -103,14 +103,14 @@ Partial Module OddsRatioCalculator
                                    vTypeDB _
                                     )
             Case 1
-                Call ReportPrinter.Invoke( _
+                Call ReportPrinter.WriteRow( _
                                    StringTable.GetString(1203120), 0, StringTable.GetString(119935), 0, _
                                    StringTable.GetString(119935), 0, _
                                    StringTable.GetString(1203203), 0, _
                                    StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _
                                    vTypeDB _
                                     )
-                Call ReportPrinter.Invoke( _
+                Call ReportPrinter.WriteRow( _
                                    StringTable.GetString(1203151), 0, StringTable.GetString(1194650), 0, _
                                    StringTable.GetString(1194655), 0, _
                                    StringTable.GetString(1203218), 0, _
@@ -118,14 +118,14 @@ Partial Module OddsRatioCalculator
                                    vTypeDB _
                                     )
             Case 2
-                Call ReportPrinter.Invoke( _
+                Call ReportPrinter.WriteRow( _
                                    StringTable.GetString(1203120), 0, StringTable.GetString(119935), 0, _
                                    StringTable.GetString(119935), 0, _
                                    StringTable.GetString(237591), 0, _
                                    StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _
                                    vTypeDB _
                                     )
-                Call ReportPrinter.Invoke( _
+                Call ReportPrinter.WriteRow( _
                                    StringTable.GetString(1203151), 0, StringTable.GetString(1194650), 0, _
                                    StringTable.GetString(1194655), 0, _
                                    StringTable.GetString(1203233), 0, _
@@ -200,14 +200,14 @@ Partial Module OddsRatioCalculator
                                              vTypeDB _
                                            )
             Case 1
-                Call ReportPrinter.Invoke( _
+                Call ReportPrinter.WriteRow( _
                                              StringTable.GetString(1203120), 0, StringTable.GetString(119935), 0, _
                                              StringTable.GetString(119935), 0, _
                                              StringTable.GetString(1203203), 0, _
                                              StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _
                                              vTypeDB _
                                            )
-                Call ReportPrinter.Invoke( _
+                Call ReportPrinter.WriteRow( _
                                              StringTable.GetString(1203151), 0, StringTable.GetString(1194650), 0, _
                                              StringTable.GetString(1194655), 0, _
                                              StringTable.GetString(1203218), 0, _
@@ -215,14 +215,14 @@ Partial Module OddsRatioCalculator
                                              vTypeDB _
                                            )
             Case 2
-                Call ReportPrinter.Invoke( _
+                Call ReportPrinter.WriteRow( _
                                              StringTable.GetString(1203120), 0, StringTable.GetString(119935), 0, _
                                              StringTable.GetString(119935), 0, _
                                              StringTable.GetString(237591), 0, _
                                              StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _
                                              vTypeDB _
                                            )
-                Call ReportPrinter.Invoke( _
+                Call ReportPrinter.WriteRow( _
                                              StringTable.GetString(1203151), 0, StringTable.GetString(1194650), 0, _
                                              StringTable.GetString(1194655), 0, _
                                              StringTable.GetString(1203233), 0, _

@@ -246,17 +246,17 @@ Partial Module OddsRatioCalculator
 				
 				ReportPrinter.WriteBlankLine(report)
 				
-				' Layout shared by the single-margin and no-margin test sections. The three Invoke
+				' Layout shared by the single-margin and no-margin test sections. The three WriteRow
 				' header rows and the interval row all pass five cells to match these stops.
 				ReportPrinter.SetRulerSixTabStops(ruler, 7, 0.5, 2.5, 4.4, 5.4, 5.7, 6.7, 7.2, 0, 0, 1, 1, 0, 0, 0)
 				
 				ReportPrinter.ApplyTabStops(ruler, report)
 				
-				ReportPrinter.Invoke("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
+				ReportPrinter.WriteRow("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
 				
 				With report
 					ReportPrinter.ApplyFormatting(report, 0, 0)
@@ -285,7 +285,7 @@ Partial Module OddsRatioCalculator
 					' Or joins the two switches, so the row appears if either kind of test is
 					' requested.
 					If options.ShowApproxTests Or options.ShowExactTests Then
-						ReportPrinter.Invoke(StringTable.GetString(731659), 0, StringTable.GetString(363163), 0, cellText1, 0, cellText2, 0, cellText3, 0, report)
+						ReportPrinter.WriteRow(StringTable.GetString(731659), 0, StringTable.GetString(363163), 0, cellText1, 0, cellText2, 0, cellText3, 0, report)
 					End If
 				End If
 				' Each Hypotheses entry is fixed by its index and pairs with the label passed
@@ -325,11 +325,11 @@ Partial Module OddsRatioCalculator
 				
 				ReportPrinter.ApplyTabStops(ruler, report)
 				
-				ReportPrinter.Invoke("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
+				ReportPrinter.WriteRow("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
 				
 				With report
 					ReportPrinter.ApplyFormatting(report, 0, 0)
@@ -344,7 +344,7 @@ Partial Module OddsRatioCalculator
 					FormatInterval(startValue, options.Stats.DiffStatistic2, options.Alpha, options.StatFormat, options.ProbFormat, intervalPrefix, noteLabel1, noteLabel2, cellText1, cellText2, cellText3)
 					cellText1 = ""
 					If options.ShowApproxTests Or options.ShowExactTests Then
-						ReportPrinter.Invoke(StringTable.GetString(731659), 0, StringTable.GetString(363163), 0, cellText1, 0, cellText2, 0, cellText3, 0, report)
+						ReportPrinter.WriteRow(StringTable.GetString(731659), 0, StringTable.GetString(363163), 0, cellText1, 0, cellText2, 0, cellText3, 0, report)
 					End If
 				End If
 				' The sum of the two switches shows this note when either approximate or exact
@@ -374,11 +374,11 @@ Partial Module OddsRatioCalculator
 				
 				ReportPrinter.ApplyTabStops(ruler, report)
 				
-				ReportPrinter.Invoke("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
+				ReportPrinter.WriteRow("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
 				
 				With report
 					ReportPrinter.ApplyFormatting(report, 0, 0)
@@ -393,7 +393,7 @@ Partial Module OddsRatioCalculator
 					FormatInterval(startValue, options.Stats.DiffStatistic3, options.Alpha, options.StatFormat, options.ProbFormat, intervalPrefix, noteLabel1, noteLabel2, cellText1, cellText2, cellText3)
 					cellText1 = ""
 					If options.ShowApproxTests Or options.ShowExactTests Then
-						ReportPrinter.Invoke(StringTable.GetString(731659), 0, StringTable.GetString(363163), 0, cellText1, 0, cellText2, 0, cellText3, 0, report)
+						ReportPrinter.WriteRow(StringTable.GetString(731659), 0, StringTable.GetString(363163), 0, cellText1, 0, cellText2, 0, cellText3, 0, report)
 					End If
 				End If
 				' Case 6 mirrors case 5 with entries 19, 23, 3, 7, 15 and 12, in the same label
@@ -426,11 +426,11 @@ Partial Module OddsRatioCalculator
 				
 				ReportPrinter.ApplyTabStops(ruler, report)
 				
-				ReportPrinter.Invoke("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
+				ReportPrinter.WriteRow("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
 				
 				With report
 					ReportPrinter.ApplyFormatting(report, 0, 0)
@@ -463,11 +463,11 @@ Partial Module OddsRatioCalculator
 				
 				ReportPrinter.ApplyTabStops(ruler, report)
 				
-				ReportPrinter.Invoke("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
+				ReportPrinter.WriteRow("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
 				
 				With report
 					ReportPrinter.ApplyFormatting(report, 0, 0)
@@ -498,11 +498,11 @@ Partial Module OddsRatioCalculator
 				
 				ReportPrinter.ApplyTabStops(ruler, report)
 				
-				ReportPrinter.Invoke("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
+				ReportPrinter.WriteRow("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
 				
 				With report
 					ReportPrinter.ApplyFormatting(report, 0, 0)
@@ -538,11 +538,11 @@ Partial Module OddsRatioCalculator
 				
 				ReportPrinter.ApplyTabStops(ruler, report)
 				
-				ReportPrinter.Invoke("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
+				ReportPrinter.WriteRow("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
 				
 				With report
 					ReportPrinter.ApplyFormatting(report, 0, 0)
@@ -576,11 +576,11 @@ Partial Module OddsRatioCalculator
 				
 				ReportPrinter.ApplyTabStops(ruler, report)
 				
-				ReportPrinter.Invoke("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
+				ReportPrinter.WriteRow("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
 				
 				With report
 					ReportPrinter.ApplyFormatting(report, 0, 0)
@@ -614,11 +614,11 @@ Partial Module OddsRatioCalculator
 				
 				ReportPrinter.ApplyTabStops(ruler, report)
 				
-				ReportPrinter.Invoke("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
+				ReportPrinter.WriteRow("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
 				
 				With report
 					ReportPrinter.ApplyFormatting(report, 0, 0)
@@ -653,11 +653,11 @@ Partial Module OddsRatioCalculator
 				
 				ReportPrinter.ApplyTabStops(ruler, report)
 				
-				ReportPrinter.Invoke("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
+				ReportPrinter.WriteRow("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
 				
 				With report
 					ReportPrinter.ApplyFormatting(report, 0, 0)
@@ -696,11 +696,11 @@ Partial Module OddsRatioCalculator
 				
 				ReportPrinter.ApplyTabStops(ruler, report)
 				
-				ReportPrinter.Invoke("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
+				ReportPrinter.WriteRow("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
 				
 				With report
 					ReportPrinter.ApplyFormatting(report, 0, 0)
@@ -739,11 +739,11 @@ Partial Module OddsRatioCalculator
 				
 				ReportPrinter.ApplyTabStops(ruler, report)
 				
-				ReportPrinter.Invoke("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
+				ReportPrinter.WriteRow("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
 				
 				With report
 					ReportPrinter.ApplyFormatting(report, 0, 0)
@@ -779,11 +779,11 @@ Partial Module OddsRatioCalculator
 				
 				ReportPrinter.ApplyTabStops(ruler, report)
 				
-				ReportPrinter.Invoke("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
+				ReportPrinter.WriteRow("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
 				
 				With report
 					ReportPrinter.ApplyFormatting(report, 0, 0)
@@ -821,11 +821,11 @@ Partial Module OddsRatioCalculator
 				
 				ReportPrinter.ApplyTabStops(ruler, report)
 				
-				ReportPrinter.Invoke("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
+				ReportPrinter.WriteRow("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
 				
 				With report
 					ReportPrinter.ApplyFormatting(report, 0, 0)
@@ -861,11 +861,11 @@ Partial Module OddsRatioCalculator
 				
 				ReportPrinter.ApplyTabStops(ruler, report)
 				
-				ReportPrinter.Invoke("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
+				ReportPrinter.WriteRow("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
 				
 				With report
 					ReportPrinter.ApplyFormatting(report, 0, 0)
@@ -998,11 +998,11 @@ Partial Module OddsRatioCalculator
 				
 				ReportPrinter.ApplyTabStops(ruler, report)
 				
-				ReportPrinter.Invoke("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
+				ReportPrinter.WriteRow("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
 				
 				With report
 					ReportPrinter.ApplyFormatting(report, 0, 0)
@@ -1038,11 +1038,11 @@ Partial Module OddsRatioCalculator
 				
 				ReportPrinter.ApplyTabStops(ruler, report)
 				
-				ReportPrinter.Invoke("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
+				ReportPrinter.WriteRow("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
 				
 				With report
 					ReportPrinter.ApplyFormatting(report, 0, 0)
@@ -1076,11 +1076,11 @@ Partial Module OddsRatioCalculator
 				
 				ReportPrinter.ApplyTabStops(ruler, report)
 				
-				ReportPrinter.Invoke("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
+				ReportPrinter.WriteRow("", 0, StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(1198776), 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(348075), 0, StringTable.GetString(1198799), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(898812) & options.HypothesisLabel, 0, report)
 				
-				ReportPrinter.Invoke(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
+				ReportPrinter.WriteRow(StringTable.GetString(437238), 0, StringTable.GetString(364478), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(1198822), 0, report)
 				
 				With report
 					ReportPrinter.ApplyFormatting(report, 0, 0)

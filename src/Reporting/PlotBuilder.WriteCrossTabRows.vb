@@ -46,8 +46,8 @@ Namespace Reporting
                                 ' variable name of the factor at index Retries.
                                 _groupHeading = _analysisInput.Factors(_analysisInput.Retries).VarName
                             End If
-                            ReportPrinter.Invoke("", 0, StringTable.GetString(728665), 0, StringTable.GetString(1125605), 0, "", 0, StringTable.GetString(799954), 0, _plotHeader)
-                            ReportPrinter.Invoke(_groupHeading, 0, StringTable.GetString(1006349), 0, StringTable.GetString(561774), 0, StringTable.GetString(797856), 0, StringTable.GetString(799963), 0, _plotHeader)
+                            ReportPrinter.WriteRow("", 0, StringTable.GetString(728665), 0, StringTable.GetString(1125605), 0, "", 0, StringTable.GetString(799954), 0, _plotHeader)
+                            ReportPrinter.WriteRow(_groupHeading, 0, StringTable.GetString(1006349), 0, StringTable.GetString(561774), 0, StringTable.GetString(797856), 0, StringTable.GetString(799963), 0, _plotHeader)
                             ReportPrinter.ApplyFormatting(_plotHeader, 0, 0)
                         End If
 
@@ -60,7 +60,7 @@ Namespace Reporting
                         ' intensity and noise use Path.
                         _rowValues(4) = ValueFormatter.FormatValue(_plotGroups(_currentRow).Spots(_columnCursor).Background, StringTable.GetString(5586))
                         _rowValues(5) = ValueFormatter.FormatValue(_plotGroups(_currentRow).Spots(_columnCursor).Noise, _analysisInput.Path)
-                        ReportPrinter.Invoke( _
+                        ReportPrinter.WriteRow( _
                             _rowValues(1), 0, _
                             _rowValues(2), _analysisInput.Rows, _
                             _rowValues(3), _analysisInput.Rows, _

@@ -46,8 +46,8 @@ Partial Friend NotInheritable Class PlotBuilder
                         Else
                             _groupHeading = _analysisInput.Factors(_analysisInput.Retries).VarName
                         End If
-                        ReportPrinter.Invoke("", 0, StringTable.GetString(728665), 0, "", 0, "", 0, StringTable.GetString(799954), 0, _plotHeader)
-                        ReportPrinter.Invoke(_groupHeading, 0, StringTable.GetString(1006349), 0, StringTable.GetString(362985), 0, StringTable.GetString(797856), 0, StringTable.GetString(799963), 0, _plotHeader)
+                        ReportPrinter.WriteRow("", 0, StringTable.GetString(728665), 0, "", 0, "", 0, StringTable.GetString(799954), 0, _plotHeader)
+                        ReportPrinter.WriteRow(_groupHeading, 0, StringTable.GetString(1006349), 0, StringTable.GetString(362985), 0, StringTable.GetString(797856), 0, StringTable.GetString(799963), 0, _plotHeader)
                         ReportPrinter.ApplyFormatting(_plotHeader, 0, 0)
                     End If
                     'new line
@@ -66,7 +66,7 @@ Partial Friend NotInheritable Class PlotBuilder
                         _rowValues(4) = ValueFormatter.FormatValue(_plotGroups(_currentRow).Negatives(_columnCursor).Background, StringTable.GetString(5586))
                         _rowValues(5) = ValueFormatter.FormatValue(_plotGroups(_currentRow).Negatives(_columnCursor).Noise, _analysisInput.Path)
                     End If
-                    ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), _analysisInput.Rows, _rowValues(3), _analysisInput.Rows, _rowValues(4), _analysisInput.Rows, _rowValues(5), _analysisInput.Rows, _plotHeader)
+                    ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _analysisInput.Rows, _rowValues(3), _analysisInput.Rows, _rowValues(4), _analysisInput.Rows, _rowValues(5), _analysisInput.Rows, _plotHeader)
                     ' On reaching the page limit, the flag is reset so the next row rewrites the
                     ' heading block and reapplies both rulers.
                     If ReportSettings.PageLayout.CurrentPage = ReportSettings.PageLayout.PageLimit Then

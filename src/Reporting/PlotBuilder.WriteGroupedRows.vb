@@ -84,7 +84,7 @@ Partial Friend NotInheritable Class PlotBuilder
                             _rowValues(6) = ""
                             _rowValues(5) = ValueFormatter.FormatValue(.UpperLimits(1).Value, _analysisInput.Format)
                             _rowValues(1) = StringTable.GetString(180489)
-                            ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), _analysisInput.Rows, _rowValues(3), _analysisInput.Rows, _rowValues(4), _analysisInput.Rows, _rowValues(5), _analysisInput.Rows, _rowValues(6), _analysisInput.Rows, _plotHeader)
+                            ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _analysisInput.Rows, _rowValues(3), _analysisInput.Rows, _rowValues(4), _analysisInput.Rows, _rowValues(5), _analysisInput.Rows, _rowValues(6), _analysisInput.Rows, _plotHeader)
                         Else
                             ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _analysisInput.Rows, _rowValues(3), _analysisInput.Rows, _rowValues(4), _analysisInput.Rows, _rowValues(5), _analysisInput.Rows, _rowValues(6), _analysisInput.Rows, _rowValues(7), _analysisInput.Rows, _plotHeader)
                         End If
@@ -110,7 +110,7 @@ Partial Friend NotInheritable Class PlotBuilder
             _rowValues(5) = ValueFormatter.FormatValue(.UpperLimits(1).Value, _analysisInput.Format)
             _rowValues(1) = StringTable.GetString(1127743)
             ' Only cells 1 and 5 are set here; the others stay Nothing.
-            ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), _analysisInput.Rows, _rowValues(3), _analysisInput.Rows, _rowValues(4), _analysisInput.Rows, _rowValues(5), _analysisInput.Rows, _rowValues(7), _analysisInput.Rows, _plotHeader)
+            ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _analysisInput.Rows, _rowValues(3), _analysisInput.Rows, _rowValues(4), _analysisInput.Rows, _rowValues(5), _analysisInput.Rows, _rowValues(7), _analysisInput.Rows, _plotHeader)
             ReportPrinter.WriteBlankLine(_plotHeader)
 
             ' The two note lines appear only when Width is nonzero.

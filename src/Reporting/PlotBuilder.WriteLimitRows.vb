@@ -61,10 +61,10 @@ Partial Friend NotInheritable Class PlotBuilder
                     End If
                     _footerText = StringTable.GetString(819786)
 
-                    ReportPrinter.Invoke("", 0, "", 0, "", 0, _analysisInput.Title, 0, _analysisInput.Title, 0, StringTable.GetString(804509), 0, _plotHeader)
-                    ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _statHeading, 0, _plotHeader)
-                    ReportPrinter.Invoke(_groupHeading, 0, StringTable.GetString(204463), 0, StringTable.GetString(128886), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, _footerText, 0, _plotHeader)
-                    ReportPrinter.Invoke(_variableHeading, 0, StringTable.GetString(808044), 0, StringTable.GetString(340974), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, StringTable.GetString(809229), 0, _plotHeader)
+                    ReportPrinter.WriteRow("", 0, "", 0, "", 0, _analysisInput.Title, 0, _analysisInput.Title, 0, StringTable.GetString(804509), 0, _plotHeader)
+                    ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _statHeading, 0, _plotHeader)
+                    ReportPrinter.WriteRow(_groupHeading, 0, StringTable.GetString(204463), 0, StringTable.GetString(128886), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, _footerText, 0, _plotHeader)
+                    ReportPrinter.WriteRow(_variableHeading, 0, StringTable.GetString(808044), 0, StringTable.GetString(340974), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, StringTable.GetString(809229), 0, _plotHeader)
                     ReportPrinter.ApplyFormatting(_plotHeader, 0, 0)
                 End If
 
@@ -90,7 +90,7 @@ Partial Friend NotInheritable Class PlotBuilder
                         If .Quality = 1 Then
                             _rowValues(1) = StringTable.GetString(180489)
                         End If
-                        ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), _analysisInput.Rows, _rowValues(3), _analysisInput.Rows, _rowValues(4), _analysisInput.Rows, _rowValues(5), _analysisInput.Rows, _rowValues(6), _analysisInput.Rows, _plotHeader)
+                        ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _analysisInput.Rows, _rowValues(3), _analysisInput.Rows, _rowValues(4), _analysisInput.Rows, _rowValues(5), _analysisInput.Rows, _rowValues(6), _analysisInput.Rows, _plotHeader)
                         ' Reaching the page limit clears the title flag, so the next row written
                         ' for any group repeats the page heading and column titles first.
                         If ReportSettings.PageLayout.CurrentPage = ReportSettings.PageLayout.PageLimit Then
@@ -115,7 +115,7 @@ Partial Friend NotInheritable Class PlotBuilder
             _rowValues(4) = ValueFormatter.FormatValue(.UpperLimits(_columnCursor).Lower, _analysisInput.Labels(_columnCursor))
             _rowValues(5) = ValueFormatter.FormatValue(.UpperLimits(_columnCursor).Upper, _analysisInput.Labels(_columnCursor))
             _rowValues(1) = StringTable.GetString(180489)
-            ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), _analysisInput.Rows, _rowValues(3), _analysisInput.Rows, _rowValues(4), _analysisInput.Rows, _rowValues(5), _analysisInput.Rows, _rowValues(6), _analysisInput.Rows, _plotHeader)
+            ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _analysisInput.Rows, _rowValues(3), _analysisInput.Rows, _rowValues(4), _analysisInput.Rows, _rowValues(5), _analysisInput.Rows, _rowValues(6), _analysisInput.Rows, _plotHeader)
         End With
         ReportPrinter.WriteBlankLine(_plotHeader)
 

@@ -51,9 +51,9 @@ Partial Friend NotInheritable Class PlotReportBuilder
                             _groupCaption = _dataSet.Factors(_dataSet.Retries).VarName
                         End If
 
-                        Call ReportPrinter.Invoke("", 0, StringTable.GetString(728665), 0, StringTable.GetString(1125605), 0, "", 0, StringTable.GetString(799954), 0, _pageHeader)
+                        Call ReportPrinter.WriteRow("", 0, StringTable.GetString(728665), 0, StringTable.GetString(1125605), 0, "", 0, StringTable.GetString(799954), 0, _pageHeader)
 
-                        Call ReportPrinter.Invoke(_groupCaption, 0, StringTable.GetString(1006349), 0, StringTable.GetString(561774), 0, StringTable.GetString(797856), 0, StringTable.GetString(799963), 0, _pageHeader)
+                        Call ReportPrinter.WriteRow(_groupCaption, 0, StringTable.GetString(1006349), 0, StringTable.GetString(561774), 0, StringTable.GetString(797856), 0, StringTable.GetString(799963), 0, _pageHeader)
 
                         Call ReportPrinter.ApplyFormatting(_pageHeader, 0, 0)
                     End If
@@ -70,7 +70,7 @@ Partial Friend NotInheritable Class PlotReportBuilder
                         _outputFields(5) = ValueFormatter.FormatValue(.Spots(_columnIndex).Noise, _dataSet.Path)
                     End With
 
-                    Call ReportPrinter.Invoke(_outputFields(1), 0, _outputFields(2), _dataSet.Rows, _outputFields(3), _dataSet.Rows, _outputFields(4), _dataSet.Rows, _outputFields(5), _dataSet.Rows, _pageHeader)
+                    Call ReportPrinter.WriteRow(_outputFields(1), 0, _outputFields(2), _dataSet.Rows, _outputFields(3), _dataSet.Rows, _outputFields(4), _dataSet.Rows, _outputFields(5), _dataSet.Rows, _pageHeader)
 
                     If ReportSettings.PageLayout.CurrentPage = ReportSettings.PageLayout.PageLimit Then
                         _titleWritten = 0

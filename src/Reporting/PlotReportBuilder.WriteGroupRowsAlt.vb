@@ -42,8 +42,8 @@ Namespace Reporting
                             Else
                                 _groupCaption = _dataSet.Factors(_dataSet.Retries).VarName
                             End If
-                            ReportPrinter.Invoke("", 0, StringTable.GetString(728665), 0, "", 0, "", 0, StringTable.GetString(799954), 0, _pageHeader)
-                            ReportPrinter.Invoke(_groupCaption, 0, StringTable.GetString(1006349), 0, StringTable.GetString(362985), 0, StringTable.GetString(797856), 0, StringTable.GetString(799963), 0, _pageHeader)
+                            ReportPrinter.WriteRow("", 0, StringTable.GetString(728665), 0, "", 0, "", 0, StringTable.GetString(799954), 0, _pageHeader)
+                            ReportPrinter.WriteRow(_groupCaption, 0, StringTable.GetString(1006349), 0, StringTable.GetString(362985), 0, StringTable.GetString(797856), 0, StringTable.GetString(799963), 0, _pageHeader)
                             ReportPrinter.ApplyFormatting(_pageHeader, 0, 0)
                         End If
                         ' ReDim gives indices 0 to 7, but only 1 to 5 are filled and printed.
@@ -61,7 +61,7 @@ Namespace Reporting
                             _outputFields(4) = ValueFormatter.FormatValue(_sectionRows(_groupRow).Negatives(_columnIndex).Background, StringTable.GetString(5586))
                             _outputFields(5) = ValueFormatter.FormatValue(_sectionRows(_groupRow).Negatives(_columnIndex).Noise, _dataSet.Path)
                         End If
-                        ReportPrinter.Invoke(_outputFields(1), 0, _outputFields(2), _dataSet.Rows, _outputFields(3), _dataSet.Rows, _outputFields(4), _dataSet.Rows, _outputFields(5), _dataSet.Rows, _pageHeader)
+                        ReportPrinter.WriteRow(_outputFields(1), 0, _outputFields(2), _dataSet.Rows, _outputFields(3), _dataSet.Rows, _outputFields(4), _dataSet.Rows, _outputFields(5), _dataSet.Rows, _pageHeader)
                         ' Once the current page equals the page limit, clearing the flag makes the
                         ' next row repeat the full heading.
                         If ReportSettings.PageLayout.CurrentPage = ReportSettings.PageLayout.PageLimit Then

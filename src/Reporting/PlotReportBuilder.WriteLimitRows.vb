@@ -155,7 +155,7 @@ Partial Friend NotInheritable Class PlotReportBuilder
             _outputFields(1) = StringTable.GetString(180489)
             _outputFields(2) = ""
             _outputFields(3) = ""
-            Call ReportPrinter.Invoke(_outputFields(1), 0, _outputFields(2), _dataSet.Rows, _outputFields(3), _dataSet.Rows, _outputFields(4), _dataSet.Rows, _outputFields(5), _dataSet.Rows, _outputFields(6), _dataSet.Rows, _pageHeader)
+            Call ReportPrinter.WriteRow(_outputFields(1), 0, _outputFields(2), _dataSet.Rows, _outputFields(3), _dataSet.Rows, _outputFields(4), _dataSet.Rows, _outputFields(5), _dataSet.Rows, _outputFields(6), _dataSet.Rows, _pageHeader)
         End With
         Call ReportPrinter.WriteBlankLine(_pageHeader)
 

@@ -38,8 +38,8 @@ Partial Friend NotInheritable Class PlotReportWriter
                         Else
                             _groupHeading = SessionConfig.Factors(SessionConfig.Retries).VarName
                         End If
-                        ReportPrinter.Invoke("", 0, StringTable.GetString(728665), 0, StringTable.GetString(1125605), 0, "", 0, StringTable.GetString(799954), 0, _headerFormat)
-                        ReportPrinter.Invoke(_groupHeading, 0, StringTable.GetString(1006349), 0, StringTable.GetString(561774), 0, StringTable.GetString(797856), 0, StringTable.GetString(799963), 0, _headerFormat)
+                        ReportPrinter.WriteRow("", 0, StringTable.GetString(728665), 0, StringTable.GetString(1125605), 0, "", 0, StringTable.GetString(799954), 0, _headerFormat)
+                        ReportPrinter.WriteRow(_groupHeading, 0, StringTable.GetString(1006349), 0, StringTable.GetString(561774), 0, StringTable.GetString(797856), 0, StringTable.GetString(799963), 0, _headerFormat)
                         ReportPrinter.ApplyFormatting(_headerFormat, 0, 0)
                     End If
 
@@ -54,7 +54,7 @@ Partial Friend NotInheritable Class PlotReportWriter
                         _rowValues(4) = ValueFormatter.FormatValue(.Spots(_columnNumber).Background, StringTable.GetString(5586))
                         _rowValues(5) = ValueFormatter.FormatValue(.Spots(_columnNumber).Noise, SessionConfig.Path)
                     End With
-                    ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), SessionConfig.Rows, _rowValues(3), SessionConfig.Rows, _rowValues(4), SessionConfig.Rows, _rowValues(5), SessionConfig.Rows, _headerFormat)
+                    ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), SessionConfig.Rows, _rowValues(3), SessionConfig.Rows, _rowValues(4), SessionConfig.Rows, _rowValues(5), SessionConfig.Rows, _headerFormat)
                     ' Reaching the page limit clears the flag, so the title, tab stops and
                     ' two-line column header are written again before the next printed row.
                     If ReportSettings.PageLayout.CurrentPage = ReportSettings.PageLayout.PageLimit Then

@@ -47,8 +47,8 @@ Partial Friend NotInheritable Class PlotReportWriter
                             _groupHeading = SessionConfig.Factors(SessionConfig.Retries).VarName
                         End If
 
-                        ReportPrinter.Invoke("", 0, StringTable.GetString(728665), 0, "", 0, "", 0, StringTable.GetString(799954), 0, _headerFormat)
-                        ReportPrinter.Invoke(_groupHeading, 0, StringTable.GetString(1006349), 0, StringTable.GetString(362985), 0, StringTable.GetString(797856), 0, StringTable.GetString(799963), 0, _headerFormat)
+                        ReportPrinter.WriteRow("", 0, StringTable.GetString(728665), 0, "", 0, "", 0, StringTable.GetString(799954), 0, _headerFormat)
+                        ReportPrinter.WriteRow(_groupHeading, 0, StringTable.GetString(1006349), 0, StringTable.GetString(362985), 0, StringTable.GetString(797856), 0, StringTable.GetString(799963), 0, _headerFormat)
                         ReportPrinter.ApplyFormatting(_headerFormat, 0, 0)
 
                     End If
@@ -70,7 +70,7 @@ Partial Friend NotInheritable Class PlotReportWriter
                         _rowValues(5) = ValueFormatter.FormatValue(_sectionItems(_rowNumber).Negatives(_columnNumber).Noise, SessionConfig.Path)
                     End If
 
-                    ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), SessionConfig.Rows, _rowValues(3), SessionConfig.Rows, _rowValues(4), SessionConfig.Rows, _rowValues(5), SessionConfig.Rows, _headerFormat)
+                    ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), SessionConfig.Rows, _rowValues(3), SessionConfig.Rows, _rowValues(4), SessionConfig.Rows, _rowValues(5), SessionConfig.Rows, _headerFormat)
 
 
                     ' A page-full check after each printed row clears the started flag, so the

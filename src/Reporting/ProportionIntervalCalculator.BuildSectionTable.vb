@@ -111,9 +111,9 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
 
             ' Only the fifth cell holds text. Under RulerList(4) it lines up with the fifth cell
             ' of the data row, the first of the two limit columns.
-            ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, StringTable.GetString(553478) + TitleText + StringTable.GetString(1192420), 0, EffectSetting)
-            ReportPrinter.Invoke(StringTable.GetString(840588), 0, StringTable.GetString(840413), 0, StringTable.GetString(840413), 0, "", 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, EffectSetting)
-            ReportPrinter.Invoke(StringTable.GetString(1192299), 0, StringTable.GetString(840634), 0, StringTable.GetString(1192330), 0, StringTable.GetString(1119782), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, EffectSetting)
+            ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, StringTable.GetString(553478) + TitleText + StringTable.GetString(1192420), 0, EffectSetting)
+            ReportPrinter.WriteRow(StringTable.GetString(840588), 0, StringTable.GetString(840413), 0, StringTable.GetString(840413), 0, "", 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, EffectSetting)
+            ReportPrinter.WriteRow(StringTable.GetString(1192299), 0, StringTable.GetString(840634), 0, StringTable.GetString(1192330), 0, StringTable.GetString(1119782), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, EffectSetting)
             ReportPrinter.ApplyFormatting(EffectSetting, 0, 0)
             ReDim ParameterArray(6)
             ParameterArray(1) = ValueFormatter.FormatValue(SuccessCount, FormatName)
@@ -122,7 +122,7 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
             ParameterArray(4) = ValueFormatter.FormatValue(ZCritical, CaptionText)
             ParameterArray(5) = ValueFormatter.FormatValue(MidConLimit.Lower, OutputPath)
             ParameterArray(6) = ValueFormatter.FormatValue(MidConLimit.Upper, OutputPath)
-            ReportPrinter.Invoke(ParameterArray(1), RowSpan, ParameterArray(2), RowSpan, ParameterArray(3), RowSpan, ParameterArray(4), RowSpan, ParameterArray(5), RowSpan, ParameterArray(6), RowSpan, EffectSetting)
+            ReportPrinter.WriteRow(ParameterArray(1), RowSpan, ParameterArray(2), RowSpan, ParameterArray(3), RowSpan, ParameterArray(4), RowSpan, ParameterArray(5), RowSpan, ParameterArray(6), RowSpan, EffectSetting)
             ReportPrinter.WriteBlankLine(EffectSetting)
             ReportPrinter.WriteBlankLine(EffectSetting)
         End If
@@ -139,9 +139,9 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
             ReportPrinter.ApplyTabStops(RulerList(4), EffectSetting)
 
 
-            ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, StringTable.GetString(553478) + TitleText + StringTable.GetString(1192420), 0, EffectSetting)
-            ReportPrinter.Invoke(StringTable.GetString(840588), 0, StringTable.GetString(840413), 0, StringTable.GetString(840413), 0, "", 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, EffectSetting)
-            ReportPrinter.Invoke(StringTable.GetString(1192299), 0, StringTable.GetString(840634), 0, StringTable.GetString(1192330), 0, StringTable.GetString(1119782), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, EffectSetting)
+            ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, StringTable.GetString(553478) + TitleText + StringTable.GetString(1192420), 0, EffectSetting)
+            ReportPrinter.WriteRow(StringTable.GetString(840588), 0, StringTable.GetString(840413), 0, StringTable.GetString(840413), 0, "", 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, EffectSetting)
+            ReportPrinter.WriteRow(StringTable.GetString(1192299), 0, StringTable.GetString(840634), 0, StringTable.GetString(1192330), 0, StringTable.GetString(1119782), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, EffectSetting)
             ReportPrinter.ApplyFormatting(EffectSetting, 0, 0)
 
             ReDim ParameterArray(6)
@@ -152,7 +152,7 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
             ParameterArray(5) = ValueFormatter.FormatValue(LowerConLimit.Lower, OutputPath)
             ParameterArray(6) = ValueFormatter.FormatValue(LowerConLimit.Upper, OutputPath)
 
-            ReportPrinter.Invoke(ParameterArray(1), RowSpan, ParameterArray(2), RowSpan, ParameterArray(3), RowSpan, ParameterArray(4), RowSpan, ParameterArray(5), RowSpan, ParameterArray(6), RowSpan, EffectSetting)
+            ReportPrinter.WriteRow(ParameterArray(1), RowSpan, ParameterArray(2), RowSpan, ParameterArray(3), RowSpan, ParameterArray(4), RowSpan, ParameterArray(5), RowSpan, ParameterArray(6), RowSpan, EffectSetting)
             ReportPrinter.WriteBlankLine(EffectSetting)
             ReportPrinter.WriteBlankLine(EffectSetting)
         End If
@@ -168,9 +168,9 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
 
             ReportPrinter.ApplyTabStops(RulerList(4), EffectSetting)
 
-            ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, StringTable.GetString(553478) + TitleText + StringTable.GetString(1192420), 0, EffectSetting)
-            ReportPrinter.Invoke(StringTable.GetString(840588), 0, StringTable.GetString(840413), 0, StringTable.GetString(840413), 0, "", 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, EffectSetting)
-            ReportPrinter.Invoke(StringTable.GetString(1192299), 0, StringTable.GetString(840634), 0, StringTable.GetString(1192330), 0, StringTable.GetString(1119782), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, EffectSetting)
+            ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, StringTable.GetString(553478) + TitleText + StringTable.GetString(1192420), 0, EffectSetting)
+            ReportPrinter.WriteRow(StringTable.GetString(840588), 0, StringTable.GetString(840413), 0, StringTable.GetString(840413), 0, "", 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, EffectSetting)
+            ReportPrinter.WriteRow(StringTable.GetString(1192299), 0, StringTable.GetString(840634), 0, StringTable.GetString(1192330), 0, StringTable.GetString(1119782), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, EffectSetting)
             ReportPrinter.ApplyFormatting(EffectSetting, 0, 0)
 
             ReDim ParameterArray(6)
@@ -181,7 +181,7 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
             ParameterArray(5) = ValueFormatter.FormatValue(UpperConLimit.Lower, OutputPath)
             ParameterArray(6) = ValueFormatter.FormatValue(UpperConLimit.Upper, OutputPath)
 
-            ReportPrinter.Invoke(ParameterArray(1), RowSpan, ParameterArray(2), RowSpan, ParameterArray(3), RowSpan, ParameterArray(4), RowSpan, ParameterArray(5), RowSpan, ParameterArray(6), RowSpan, EffectSetting)
+            ReportPrinter.WriteRow(ParameterArray(1), RowSpan, ParameterArray(2), RowSpan, ParameterArray(3), RowSpan, ParameterArray(4), RowSpan, ParameterArray(5), RowSpan, ParameterArray(6), RowSpan, EffectSetting)
             ReportPrinter.WriteBlankLine(EffectSetting)
             ReportPrinter.WriteBlankLine(EffectSetting)
         End If
@@ -198,9 +198,9 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
 
             ReportPrinter.ApplyTabStops(RulerList(4), EffectSetting)
 
-            ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, StringTable.GetString(553478) + TitleText + StringTable.GetString(1192420), 0, EffectSetting)
-            ReportPrinter.Invoke(StringTable.GetString(840588), 0, StringTable.GetString(840413), 0, StringTable.GetString(840413), 0, "", 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, EffectSetting)
-            ReportPrinter.Invoke(StringTable.GetString(1192299), 0, StringTable.GetString(840634), 0, StringTable.GetString(1192330), 0, StringTable.GetString(1119782), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, EffectSetting)
+            ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, StringTable.GetString(553478) + TitleText + StringTable.GetString(1192420), 0, EffectSetting)
+            ReportPrinter.WriteRow(StringTable.GetString(840588), 0, StringTable.GetString(840413), 0, StringTable.GetString(840413), 0, "", 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, EffectSetting)
+            ReportPrinter.WriteRow(StringTable.GetString(1192299), 0, StringTable.GetString(840634), 0, StringTable.GetString(1192330), 0, StringTable.GetString(1119782), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, EffectSetting)
             ReportPrinter.ApplyFormatting(EffectSetting, 0, 0)
 
             ReDim ParameterArray(6)
@@ -212,7 +212,7 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
             ParameterArray(4) = ValueFormatter.FormatValue(ZCritical, CaptionText)
             ParameterArray(5) = ValueFormatter.FormatValue(TailConLimit.Lower, OutputPath)
             ParameterArray(6) = ValueFormatter.FormatValue(TailConLimit.Upper, OutputPath)
-            ReportPrinter.Invoke(ParameterArray(1), RowSpan, ParameterArray(2), RowSpan, ParameterArray(3), RowSpan, ParameterArray(4), RowSpan, ParameterArray(5), RowSpan, ParameterArray(6), RowSpan, EffectSetting)
+            ReportPrinter.WriteRow(ParameterArray(1), RowSpan, ParameterArray(2), RowSpan, ParameterArray(3), RowSpan, ParameterArray(4), RowSpan, ParameterArray(5), RowSpan, ParameterArray(6), RowSpan, EffectSetting)
             ReportPrinter.WriteBlankLine(EffectSetting)
             ReportPrinter.WriteBlankLine(EffectSetting)
         End If
@@ -228,7 +228,7 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
             Case 420
                 ' Ruler 5 gets five stops for the five-cell table of this case, and ruler 6 adds a
                 ' stop at 6.3 for the six-cell tables. The stops must stay in step with the number
-                ' of cells in the Invoke calls that use each ruler.
+                ' of cells in the WriteRow calls that use each ruler.
                 ReportPrinter.SetRulerSixTabStops(RulerList(5), 5L, 0.5, 1.8, 3.3, 4.3, 5.3, 0, 0, 0, 0, 0, 0, 0, 0, 0)
                 ReportPrinter.SetRulerSixTabStops(RulerList(6), 6L, 0.5, 1.8, 3.3, 4.3, 5.3, 6.3, 0, 0, 0, 0, 0, 0, 0, 0)
                 ' TotalPages, PageIndex, LineCount and FontSize each enable one hypothesis table
@@ -250,8 +250,8 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
                     PrintRecord(1, d)
                     ' The first heading cell is blank over the row-label column. The last cell is
                     ' title1, which depends on d.
-                    ReportPrinter.Invoke("", 0, StringTable.GetString(797597), 0, StringTable.GetString(840413), 0, StringTable.GetString(799954), 0, title1, 0, EffectSetting)
-                    ReportPrinter.Invoke(StringTable.GetString(348075), 0, StringTable.GetString(797620), 0, StringTable.GetString(220365), 0, StringTable.GetString(799963), 0, LabelText, 0, EffectSetting)
+                    ReportPrinter.WriteRow("", 0, StringTable.GetString(797597), 0, StringTable.GetString(840413), 0, StringTable.GetString(799954), 0, title1, 0, EffectSetting)
+                    ReportPrinter.WriteRow(StringTable.GetString(348075), 0, StringTable.GetString(797620), 0, StringTable.GetString(220365), 0, StringTable.GetString(799963), 0, LabelText, 0, EffectSetting)
 
 
                     ReportPrinter.ApplyFormatting(EffectSetting, 0, 0)
@@ -283,13 +283,13 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
                     ' one of the two table strings. A flag below 1 or above 3 makes Choose return
                     ' Nothing.
                     ParameterArray(5) = Choose(TableHeight, "", StringTable.GetString(199614), StringTable.GetString(199621))
-                    ReportPrinter.Invoke(ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(3), 0, ParameterArray(4), 0, ParameterArray(5), 0, EffectSetting)
+                    ReportPrinter.WriteRow(ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(3), 0, ParameterArray(4), 0, ParameterArray(5), 0, EffectSetting)
                     ParameterArray(1) = StringTable.GetString(962631)
                     ParameterArray(2) = StringTable.GetString(1192717) + Format(ScoreAlpha, "")
                     ParameterArray(3) = ValueFormatter.FormatValue(ObservedProportion, OutputPath)
                     ParameterArray(4) = ValueFormatter.FormatValue(BufferObject, UnitText)
                     ParameterArray(5) = Choose(RetryCount, "", StringTable.GetString(199614), StringTable.GetString(199621))
-                    ReportPrinter.Invoke(ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(3), 0, ParameterArray(4), 0, ParameterArray(5), 0, EffectSetting)
+                    ReportPrinter.WriteRow(ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(3), 0, ParameterArray(4), 0, ParameterArray(5), 0, EffectSetting)
                     ParameterArray(1) = StringTable.GetString(962660)
                     ParameterArray(2) = Format(ScoreBeta, "") + StringTable.GetString(1192726) + Format(ScoreAlpha, "")
                     ' The combined row shows no observed proportion. The slot is blanked on
@@ -298,7 +298,7 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
                     ParameterArray(3) = ""
                     ParameterArray(4) = ValueFormatter.FormatValue(ReserveObject, UnitText)
                     ParameterArray(5) = Choose(PassCount, "", StringTable.GetString(199614), StringTable.GetString(199621))
-                    ReportPrinter.Invoke(ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(3), 0, ParameterArray(4), 0, ParameterArray(5), 0, EffectSetting)
+                    ReportPrinter.WriteRow(ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(3), 0, ParameterArray(4), 0, ParameterArray(5), 0, EffectSetting)
                     ReportPrinter.WriteBlankLine(EffectSetting)
                     ReportPrinter.WriteBlankLine(EffectSetting)
                 End If
@@ -313,8 +313,8 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
                     ReportPrinter.ApplyFormatting(EffectSetting, 0, 0)
                     ReportPrinter.ApplyTabStops(RulerList(6), EffectSetting)
                     PrintRecord(1, d)
-                    ReportPrinter.Invoke("", 0, StringTable.GetString(797597), 0, StringTable.GetString(840413), 0, "", 0, StringTable.GetString(799954), 0, title1, 0, EffectSetting)
-                    ReportPrinter.Invoke(StringTable.GetString(348075), 0, StringTable.GetString(797620), 0, StringTable.GetString(220365), 0, StringTable.GetString(1120532), 0, StringTable.GetString(799963), 0, LabelText, 0, EffectSetting)
+                    ReportPrinter.WriteRow("", 0, StringTable.GetString(797597), 0, StringTable.GetString(840413), 0, "", 0, StringTable.GetString(799954), 0, title1, 0, EffectSetting)
+                    ReportPrinter.WriteRow(StringTable.GetString(348075), 0, StringTable.GetString(797620), 0, StringTable.GetString(220365), 0, StringTable.GetString(1120532), 0, StringTable.GetString(799963), 0, LabelText, 0, EffectSetting)
                     ReportPrinter.ApplyFormatting(EffectSetting, 0, 0)
 
 
@@ -339,7 +339,7 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
                     ParameterArray(5) = ValueFormatter.FormatValue(TargetObject, UnitText)
                     ParameterArray(6) = Choose(RowCount, "", StringTable.GetString(199614), StringTable.GetString(199621))
 
-                    ReportPrinter.Invoke(ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(3), 0, ParameterArray(4), 0, ParameterArray(5), 0, ParameterArray(6), 0, EffectSetting)
+                    ReportPrinter.WriteRow(ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(3), 0, ParameterArray(4), 0, ParameterArray(5), 0, ParameterArray(6), 0, EffectSetting)
 
                     ParameterArray(1) = StringTable.GetString(962631)
                     ParameterArray(2) = StringTable.GetString(1192717) + Format(ScoreAlpha, "")
@@ -347,7 +347,7 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
                     ParameterArray(4) = ValueFormatter.FormatValue(HandleObject, CaptionText)
                     ParameterArray(5) = ValueFormatter.FormatValue(SourceObject, UnitText)
                     ParameterArray(6) = Choose(ColumnCount, "", StringTable.GetString(199614), StringTable.GetString(199621))
-                    ReportPrinter.Invoke(ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(3), 0, ParameterArray(4), 0, ParameterArray(5), 0, ParameterArray(6), 0, EffectSetting)
+                    ReportPrinter.WriteRow(ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(3), 0, ParameterArray(4), 0, ParameterArray(5), 0, ParameterArray(6), 0, EffectSetting)
 
                     ParameterArray(1) = StringTable.GetString(962660)
                     ParameterArray(2) = Format(ScoreBeta, "") + StringTable.GetString(1192726) + Format(ScoreAlpha, "")
@@ -358,7 +358,7 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
                     ParameterArray(4) = ""
                     ParameterArray(5) = ValueFormatter.FormatValue(ContextObject, UnitText)
                     ParameterArray(6) = Choose(BinCount, "", StringTable.GetString(199614), StringTable.GetString(199621))
-                    ReportPrinter.Invoke(ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(3), 0, ParameterArray(4), 0, ParameterArray(5), 0, ParameterArray(6), 0, EffectSetting)
+                    ReportPrinter.WriteRow(ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(3), 0, ParameterArray(4), 0, ParameterArray(5), 0, ParameterArray(6), 0, EffectSetting)
                     ReportPrinter.WriteBlankLine(EffectSetting)
                     ReportPrinter.WriteBlankLine(EffectSetting)
                 End If
@@ -374,8 +374,8 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
                     ReportPrinter.ApplyFormatting(EffectSetting, 0, 0)
                     ReportPrinter.ApplyTabStops(RulerList(6), EffectSetting)
                     PrintRecord(1, d)
-                    ReportPrinter.Invoke("", 0, StringTable.GetString(797597), 0, StringTable.GetString(840413), 0, "", 0, StringTable.GetString(799954), 0, title1, 0, EffectSetting)
-                    ReportPrinter.Invoke(StringTable.GetString(348075), 0, StringTable.GetString(797620), 0, StringTable.GetString(220365), 0, StringTable.GetString(1120532), 0, StringTable.GetString(799963), 0, LabelText, 0, EffectSetting)
+                    ReportPrinter.WriteRow("", 0, StringTable.GetString(797597), 0, StringTable.GetString(840413), 0, "", 0, StringTable.GetString(799954), 0, title1, 0, EffectSetting)
+                    ReportPrinter.WriteRow(StringTable.GetString(348075), 0, StringTable.GetString(797620), 0, StringTable.GetString(220365), 0, StringTable.GetString(1120532), 0, StringTable.GetString(799963), 0, LabelText, 0, EffectSetting)
                     ReportPrinter.ApplyFormatting(EffectSetting, 0, 0)
 
 
@@ -394,7 +394,7 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
                     ParameterArray(5) = ValueFormatter.FormatValue(TargetObject, UnitText)
                     ParameterArray(6) = Choose(RowCount, "", StringTable.GetString(199614), StringTable.GetString(199621))
 
-                    ReportPrinter.Invoke(ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(3), 0, ParameterArray(4), 0, ParameterArray(5), 0, ParameterArray(6), 0, EffectSetting)
+                    ReportPrinter.WriteRow(ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(3), 0, ParameterArray(4), 0, ParameterArray(5), 0, ParameterArray(6), 0, EffectSetting)
 
                     ParameterArray(1) = StringTable.GetString(962631)
                     ParameterArray(2) = StringTable.GetString(1192717) + Format(ScoreAlpha, "")
@@ -403,7 +403,7 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
                     ParameterArray(5) = ValueFormatter.FormatValue(SourceObject, UnitText)
                     ParameterArray(6) = Choose(ColumnCount, "", StringTable.GetString(199614), StringTable.GetString(199621))
 
-                    ReportPrinter.Invoke(ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(3), 0, ParameterArray(4), 0, ParameterArray(5), 0, ParameterArray(6), 0, EffectSetting)
+                    ReportPrinter.WriteRow(ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(3), 0, ParameterArray(4), 0, ParameterArray(5), 0, ParameterArray(6), 0, EffectSetting)
                     ParameterArray(1) = StringTable.GetString(962660)
                     ParameterArray(2) = Format(ScoreBeta, "") + StringTable.GetString(1192726) + Format(ScoreAlpha, "")
                     ' Blanked for the same reason as in the PageIndex table: ParameterArray still
@@ -413,7 +413,7 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
                     ParameterArray(5) = ValueFormatter.FormatValue(ContextObject, UnitText)
                     ParameterArray(6) = Choose(BinCount, "", StringTable.GetString(199614), StringTable.GetString(199621))
 
-                    ReportPrinter.Invoke(ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(3), 0, ParameterArray(4), 0, ParameterArray(5), 0, ParameterArray(6), 0, EffectSetting)
+                    ReportPrinter.WriteRow(ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(3), 0, ParameterArray(4), 0, ParameterArray(5), 0, ParameterArray(6), 0, EffectSetting)
 
 
                     ReportPrinter.WriteBlankLine(EffectSetting)
@@ -431,8 +431,8 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
                     ReportPrinter.ApplyFormatting(EffectSetting, 0, 0)
                     ReportPrinter.ApplyTabStops(RulerList(6), EffectSetting)
                     PrintRecord(1, d)
-                    ReportPrinter.Invoke("", 0, StringTable.GetString(797597), 0, StringTable.GetString(840413), 0, "", 0, StringTable.GetString(799954), 0, title1, 0, EffectSetting)
-                    ReportPrinter.Invoke(StringTable.GetString(348075), 0, StringTable.GetString(797620), 0, StringTable.GetString(220365), 0, StringTable.GetString(1120532), 0, StringTable.GetString(799963), 0, LabelText, 0, EffectSetting)
+                    ReportPrinter.WriteRow("", 0, StringTable.GetString(797597), 0, StringTable.GetString(840413), 0, "", 0, StringTable.GetString(799954), 0, title1, 0, EffectSetting)
+                    ReportPrinter.WriteRow(StringTable.GetString(348075), 0, StringTable.GetString(797620), 0, StringTable.GetString(220365), 0, StringTable.GetString(1120532), 0, StringTable.GetString(799963), 0, LabelText, 0, EffectSetting)
                     ReportPrinter.ApplyFormatting(EffectSetting, 0, 0)
 
 
@@ -451,7 +451,7 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
                     ParameterArray(5) = ValueFormatter.FormatValue(TargetObject, UnitText)
                     ParameterArray(6) = Choose(RowCount, "", StringTable.GetString(199614), StringTable.GetString(199621))
 
-                    ReportPrinter.Invoke(ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(3), 0, ParameterArray(4), 0, ParameterArray(5), 0, ParameterArray(6), 0, EffectSetting)
+                    ReportPrinter.WriteRow(ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(3), 0, ParameterArray(4), 0, ParameterArray(5), 0, ParameterArray(6), 0, EffectSetting)
 
                     ParameterArray(1) = StringTable.GetString(962631)
                     ParameterArray(2) = StringTable.GetString(1192717) + Format(ScoreAlpha, "")
@@ -460,7 +460,7 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
                     ParameterArray(5) = ValueFormatter.FormatValue(SourceObject, UnitText)
                     ParameterArray(6) = Choose(ColumnCount, "", StringTable.GetString(199614), StringTable.GetString(199621))
 
-                    ReportPrinter.Invoke(ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(3), 0, ParameterArray(4), 0, ParameterArray(5), 0, ParameterArray(6), 0, EffectSetting)
+                    ReportPrinter.WriteRow(ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(3), 0, ParameterArray(4), 0, ParameterArray(5), 0, ParameterArray(6), 0, EffectSetting)
                     ParameterArray(1) = StringTable.GetString(962660)
                     ParameterArray(2) = Format(ScoreBeta, "") + StringTable.GetString(1192726) + Format(ScoreAlpha, "")
                     ' Blanked for the same reason: ParameterArray still holds the second row.
@@ -469,7 +469,7 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
                     ParameterArray(5) = ValueFormatter.FormatValue(ContextObject, UnitText)
                     ParameterArray(6) = Choose(BinCount, "", StringTable.GetString(199614), StringTable.GetString(199621))
 
-                    ReportPrinter.Invoke(ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(3), 0, ParameterArray(4), 0, ParameterArray(5), 0, ParameterArray(6), 0, EffectSetting)
+                    ReportPrinter.WriteRow(ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(3), 0, ParameterArray(4), 0, ParameterArray(5), 0, ParameterArray(6), 0, EffectSetting)
 
 
                     ReportPrinter.WriteBlankLine(EffectSetting)
@@ -565,8 +565,8 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
                     PrintRecord(2, d)
                     ' The five heading cells match the five data cells. The third heading cell
                     ' covers the CaptionText value that the first compact table does not have.
-                    ReportPrinter.Invoke(StringTable.GetString(797597), 0, StringTable.GetString(840413), 0, "", 0, StringTable.GetString(799954), 0, title1, 0, EffectSetting)
-                    ReportPrinter.Invoke(StringTable.GetString(797620), 0, StringTable.GetString(220365), 0, StringTable.GetString(1120532), 0, StringTable.GetString(799963), 0, LabelText, 0, EffectSetting)
+                    ReportPrinter.WriteRow(StringTable.GetString(797597), 0, StringTable.GetString(840413), 0, "", 0, StringTable.GetString(799954), 0, title1, 0, EffectSetting)
+                    ReportPrinter.WriteRow(StringTable.GetString(797620), 0, StringTable.GetString(220365), 0, StringTable.GetString(1120532), 0, StringTable.GetString(799963), 0, LabelText, 0, EffectSetting)
 
                     ReportPrinter.ApplyFormatting(EffectSetting, 0, 0)
 
@@ -595,15 +595,15 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
 
                     Select Case ColumnSpan
                         Case 0
-                            ReportPrinter.Invoke(DisplayText, 0, ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(5), 0, ParameterArray(8), 0, EffectSetting)
+                            ReportPrinter.WriteRow(DisplayText, 0, ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(5), 0, ParameterArray(8), 0, EffectSetting)
                         Case 1
-                            ReportPrinter.Invoke(DescriptionText, 0, ParameterArray(1), 0, ParameterArray(3), 0, ParameterArray(6), 0, ParameterArray(9), 0, EffectSetting)
+                            ReportPrinter.WriteRow(DescriptionText, 0, ParameterArray(1), 0, ParameterArray(3), 0, ParameterArray(6), 0, ParameterArray(9), 0, EffectSetting)
                         Case 2
-                            ReportPrinter.Invoke(HelpText, 0, ParameterArray(1), 0, ParameterArray(4), 0, ParameterArray(7), 0, ParameterArray(10), 0, EffectSetting)
+                            ReportPrinter.WriteRow(HelpText, 0, ParameterArray(1), 0, ParameterArray(4), 0, ParameterArray(7), 0, ParameterArray(10), 0, EffectSetting)
                         Case Else
-                            ReportPrinter.Invoke(DisplayText, 0, ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(5), 0, ParameterArray(8), 0, EffectSetting)
-                            ReportPrinter.Invoke(DescriptionText, 0, ParameterArray(1), 0, ParameterArray(3), 0, ParameterArray(6), 0, ParameterArray(9), 0, EffectSetting)
-                            ReportPrinter.Invoke(HelpText, 0, ParameterArray(1), 0, ParameterArray(4), 0, ParameterArray(7), 0, ParameterArray(10), 0, EffectSetting)
+                            ReportPrinter.WriteRow(DisplayText, 0, ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(5), 0, ParameterArray(8), 0, EffectSetting)
+                            ReportPrinter.WriteRow(DescriptionText, 0, ParameterArray(1), 0, ParameterArray(3), 0, ParameterArray(6), 0, ParameterArray(9), 0, EffectSetting)
+                            ReportPrinter.WriteRow(HelpText, 0, ParameterArray(1), 0, ParameterArray(4), 0, ParameterArray(7), 0, ParameterArray(10), 0, EffectSetting)
                     End Select
                     ReportPrinter.WriteBlankLine(EffectSetting)
                     ReportPrinter.WriteBlankLine(EffectSetting)
@@ -623,8 +623,8 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
                     ReportPrinter.ApplyFormatting(EffectSetting, 0, 0)
                     ReportPrinter.ApplyTabStops(RulerList(6), EffectSetting)
                     PrintRecord(2, d)
-                    ReportPrinter.Invoke(StringTable.GetString(797597), 0, StringTable.GetString(840413), 0, "", 0, StringTable.GetString(799954), 0, title1, 0, EffectSetting)
-                    ReportPrinter.Invoke(StringTable.GetString(797620), 0, StringTable.GetString(220365), 0, StringTable.GetString(1120532), 0, StringTable.GetString(799963), 0, LabelText, 0, EffectSetting)
+                    ReportPrinter.WriteRow(StringTable.GetString(797597), 0, StringTable.GetString(840413), 0, "", 0, StringTable.GetString(799954), 0, title1, 0, EffectSetting)
+                    ReportPrinter.WriteRow(StringTable.GetString(797620), 0, StringTable.GetString(220365), 0, StringTable.GetString(1120532), 0, StringTable.GetString(799963), 0, LabelText, 0, EffectSetting)
 
                     ReportPrinter.ApplyFormatting(EffectSetting, 0, 0)
 
@@ -648,15 +648,15 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
 
                     Select Case ColumnSpan
                         Case 0
-                            ReportPrinter.Invoke(DisplayText, 0, ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(5), 0, ParameterArray(8), 0, EffectSetting)
+                            ReportPrinter.WriteRow(DisplayText, 0, ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(5), 0, ParameterArray(8), 0, EffectSetting)
                         Case 1
-                            ReportPrinter.Invoke(DescriptionText, 0, ParameterArray(1), 0, ParameterArray(3), 0, ParameterArray(6), 0, ParameterArray(9), 0, EffectSetting)
+                            ReportPrinter.WriteRow(DescriptionText, 0, ParameterArray(1), 0, ParameterArray(3), 0, ParameterArray(6), 0, ParameterArray(9), 0, EffectSetting)
                         Case 2
-                            ReportPrinter.Invoke(HelpText, 0, ParameterArray(1), 0, ParameterArray(4), 0, ParameterArray(7), 0, ParameterArray(10), 0, EffectSetting)
+                            ReportPrinter.WriteRow(HelpText, 0, ParameterArray(1), 0, ParameterArray(4), 0, ParameterArray(7), 0, ParameterArray(10), 0, EffectSetting)
                         Case Else
-                            ReportPrinter.Invoke(DisplayText, 0, ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(5), 0, ParameterArray(8), 0, EffectSetting)
-                            ReportPrinter.Invoke(DescriptionText, 0, ParameterArray(1), 0, ParameterArray(3), 0, ParameterArray(6), 0, ParameterArray(9), 0, EffectSetting)
-                            ReportPrinter.Invoke(HelpText, 0, ParameterArray(1), 0, ParameterArray(4), 0, ParameterArray(7), 0, ParameterArray(10), 0, EffectSetting)
+                            ReportPrinter.WriteRow(DisplayText, 0, ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(5), 0, ParameterArray(8), 0, EffectSetting)
+                            ReportPrinter.WriteRow(DescriptionText, 0, ParameterArray(1), 0, ParameterArray(3), 0, ParameterArray(6), 0, ParameterArray(9), 0, EffectSetting)
+                            ReportPrinter.WriteRow(HelpText, 0, ParameterArray(1), 0, ParameterArray(4), 0, ParameterArray(7), 0, ParameterArray(10), 0, EffectSetting)
                     End Select
                     ReportPrinter.WriteBlankLine(EffectSetting)
                     ReportPrinter.WriteBlankLine(EffectSetting)
@@ -676,8 +676,8 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
                     ReportPrinter.ApplyFormatting(EffectSetting, 0, 0)
                     ReportPrinter.ApplyTabStops(RulerList(6), EffectSetting)
                     PrintRecord(2, d)
-                    ReportPrinter.Invoke(StringTable.GetString(797597), 0, StringTable.GetString(840413), 0, "", 0, StringTable.GetString(799954), 0, title1, 0, EffectSetting)
-                    ReportPrinter.Invoke(StringTable.GetString(797620), 0, StringTable.GetString(220365), 0, StringTable.GetString(1120532), 0, StringTable.GetString(799963), 0, LabelText, 0, EffectSetting)
+                    ReportPrinter.WriteRow(StringTable.GetString(797597), 0, StringTable.GetString(840413), 0, "", 0, StringTable.GetString(799954), 0, title1, 0, EffectSetting)
+                    ReportPrinter.WriteRow(StringTable.GetString(797620), 0, StringTable.GetString(220365), 0, StringTable.GetString(1120532), 0, StringTable.GetString(799963), 0, LabelText, 0, EffectSetting)
 
                     ReportPrinter.ApplyFormatting(EffectSetting, 0, 0)
 
@@ -701,15 +701,15 @@ Partial Friend NotInheritable Class ProportionIntervalCalculator
 
                     Select Case ColumnSpan
                         Case 0
-                            ReportPrinter.Invoke(DisplayText, 0, ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(5), 0, ParameterArray(8), 0, EffectSetting)
+                            ReportPrinter.WriteRow(DisplayText, 0, ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(5), 0, ParameterArray(8), 0, EffectSetting)
                         Case 1
-                            ReportPrinter.Invoke(DescriptionText, 0, ParameterArray(1), 0, ParameterArray(3), 0, ParameterArray(6), 0, ParameterArray(9), 0, EffectSetting)
+                            ReportPrinter.WriteRow(DescriptionText, 0, ParameterArray(1), 0, ParameterArray(3), 0, ParameterArray(6), 0, ParameterArray(9), 0, EffectSetting)
                         Case 2
-                            ReportPrinter.Invoke(HelpText, 0, ParameterArray(1), 0, ParameterArray(4), 0, ParameterArray(7), 0, ParameterArray(10), 0, EffectSetting)
+                            ReportPrinter.WriteRow(HelpText, 0, ParameterArray(1), 0, ParameterArray(4), 0, ParameterArray(7), 0, ParameterArray(10), 0, EffectSetting)
                         Case Else
-                            ReportPrinter.Invoke(DisplayText, 0, ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(5), 0, ParameterArray(8), 0, EffectSetting)
-                            ReportPrinter.Invoke(DescriptionText, 0, ParameterArray(1), 0, ParameterArray(3), 0, ParameterArray(6), 0, ParameterArray(9), 0, EffectSetting)
-                            ReportPrinter.Invoke(HelpText, 0, ParameterArray(1), 0, ParameterArray(4), 0, ParameterArray(7), 0, ParameterArray(10), 0, EffectSetting)
+                            ReportPrinter.WriteRow(DisplayText, 0, ParameterArray(1), 0, ParameterArray(2), 0, ParameterArray(5), 0, ParameterArray(8), 0, EffectSetting)
+                            ReportPrinter.WriteRow(DescriptionText, 0, ParameterArray(1), 0, ParameterArray(3), 0, ParameterArray(6), 0, ParameterArray(9), 0, EffectSetting)
+                            ReportPrinter.WriteRow(HelpText, 0, ParameterArray(1), 0, ParameterArray(4), 0, ParameterArray(7), 0, ParameterArray(10), 0, EffectSetting)
                     End Select
 
                     ReportPrinter.WriteBlankLine(EffectSetting)

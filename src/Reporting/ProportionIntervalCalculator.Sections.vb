@@ -11,7 +11,7 @@ Namespace Reporting
             If kind = 1 Then
                 ReportPrinter.WriteCells("", 0, "", 0, "", 0, StringTable.GetString(962683), 0, EffectSetting)
             Else
-                ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, StringTable.GetString(962683), 0, EffectSetting)
+                ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, StringTable.GetString(962683), 0, EffectSetting)
             End If
         End Sub
 

@@ -122,11 +122,11 @@ Partial Friend NotInheritable Class RegressionEngine
 
         ReportPrinter.ApplyFormatting(Report, 1, 1)
 
-        ReportPrinter.Invoke(Messages(8), 0, "", 0, Messages(8), 0, Messages(10), 0, _
+        ReportPrinter.WriteRow(Messages(8), 0, "", 0, Messages(8), 0, Messages(10), 0, _
          Messages(29), 0, Messages(35), 0, Report)
 
         ' The confidence heading shows 100*(1-Alpha). For example, Alpha 0.05 gives 95.
-        ReportPrinter.Invoke(Messages(12), 0, StringTable.GetString(799489), 0, _
+        ReportPrinter.WriteRow(Messages(12), 0, StringTable.GetString(799489), 0, _
          Messages(9), 0, Messages(11), 0, _
          Format(100 * (1 - PlotParms.Alpha), "") & StringTable.GetString(912713), 0, _
          Format(100 * (1 - PlotParms.Alpha), "") & StringTable.GetString(912713), 0, Report)
@@ -159,7 +159,7 @@ Partial Friend NotInheritable Class RegressionEngine
                 OutputRow(2) = Solution(ParmIndex) + Margin * DeltaVector(ParmIndex)
             End If
 
-            ReportPrinter.Invoke(ParmNames(ParmIndex), 0, _
+            ReportPrinter.WriteRow(ParmNames(ParmIndex), 0, _
              TermsA(ParmIndex), 0, _
              Solution(ParmIndex), DecimalPlaces, _
              DeltaVector(ParmIndex), DecimalPlaces, _

@@ -244,15 +244,15 @@ Partial Friend NotInheritable Class RegressionEngine
                 ' Confidence level label, e.g. Alpha=0.05 gives 95.
                 TextBuffer = Format(100.0 * (1.0 - PlotParms.Alpha), StringTable.GetString(896481)) + StringTable.GetString(29085)
 
-                ReportPrinter.Invoke(Messages(27), 0, "", 0, Messages(26), 0, Messages(29) + StringTable.GetString(50054) + TextBuffer, 0, Messages(35) + StringTable.GetString(50054) + TextBuffer, 0, Report)
-                ReportPrinter.Invoke(Messages(28), 0, ReportSettings.Columns(MaxIter), 0, Messages(34), 0, Messages(34), 0, Messages(34), 0, Messages(33), 0, Report)
+                ReportPrinter.WriteRow(Messages(27), 0, "", 0, Messages(26), 0, Messages(29) + StringTable.GetString(50054) + TextBuffer, 0, Messages(35) + StringTable.GetString(50054) + TextBuffer, 0, Report)
+                ReportPrinter.WriteRow(Messages(28), 0, ReportSettings.Columns(MaxIter), 0, Messages(34), 0, Messages(34), 0, Messages(34), 0, Messages(33), 0, Report)
 
                 ReportPrinter.ApplyFormatting(Report, 0, 0)
             End If
 
             ComputeObservation()
 
-            ReportPrinter.Invoke(ObsOrder(ObsIndex), 0, FinalValues(ObsIndex), DecimalPlaces, Kappa, DecimalPlaces, Limit, DecimalPlaces, Bias, DecimalPlaces, Offset2, DecimalPlaces, Report)
+            ReportPrinter.WriteRow(ObsOrder(ObsIndex), 0, FinalValues(ObsIndex), DecimalPlaces, Kappa, DecimalPlaces, Limit, DecimalPlaces, Bias, DecimalPlaces, Offset2, DecimalPlaces, Report)
 
             ' Resetting Tier here reprints the headers on the next page.
             If ReportSettings.PageLayout.CurrentPage = ReportSettings.PageLayout.PageLimit Then

@@ -219,7 +219,7 @@ Partial Module RegressionMethods
                 cells(4) = ValueFormatter.FormatValue(BD.LCL(I), FS)
                 cells(5) = ValueFormatter.FormatValue(BD.UCL(I), FS)
             End If
-            ReportPrinter.Invoke(cells(1), 0, cells(2), NEP, cells(3), NEP, cells(4), NEP, cells(5), NEP, HT)
+            ReportPrinter.WriteRow(cells(1), 0, cells(2), NEP, cells(3), NEP, cells(4), NEP, cells(5), NEP, HT)
         Next I
     End Sub
     ''' <summary>
@@ -273,7 +273,7 @@ Partial Module RegressionMethods
                 cells(4) = ValueFormatter.FormatValue(BD.LCL(I), FS)
                 cells(5) = ValueFormatter.FormatValue(BD.UCL(I), FS)
             End If
-            ReportPrinter.Invoke(cells(1), 0, cells(2), NEP, cells(3), NEP, cells(4), NEP, cells(5), NEP, HT)
+            ReportPrinter.WriteRow(cells(1), 0, cells(2), NEP, cells(3), NEP, cells(4), NEP, cells(5), NEP, HT)
         Next I
     End Sub
     ''' <summary>

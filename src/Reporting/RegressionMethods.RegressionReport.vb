@@ -38,7 +38,7 @@ Partial Module RegressionMethods
                     ' different ruler.
                     Case 6, 7, 8
                         ReportPrinter.ApplyTabStops(rulers(3), header)
-                    ' Types 13 and 14 write five-column rows through Invoke, so they use their own
+                    ' Types 13 and 14 write five-column rows through WriteRow, so they use their own
                     ' ruler.
                     Case 13, 14
                         ReportPrinter.ApplyTabStops(rulers(16), header)
@@ -76,12 +76,12 @@ Partial Module RegressionMethods
                         ReportPrinter.WriteRow(StringTable.GetString(553675), 0, StringTable.GetString(935387), 0, StringTable.GetString(57007), 0, StringTable.GetString(644936), 0, StringTable.GetString(863924), 0, StringTable.GetString(645038), 0, StringTable.GetString(863941), 0, header)
                     Case 5
                         ' With NoInt = 0 the row has seven columns. Otherwise the six-column
-                        ' Invoke row drops the 1106887 entry, and the other columns stay in the
+                        ' WriteRow row drops the 1106887 entry, and the other columns stay in the
                         ' same order.
                         If regression.NoInt = 0 Then
                             ReportPrinter.WriteRow(StringTable.GetString(553675), 0, StringTable.GetString(644936), 0, StringTable.GetString(644997), 0, StringTable.GetString(645038), 0, StringTable.GetString(644980), 0, StringTable.GetString(1106887), 0, StringTable.GetString(1106908), 0, header)
                         Else
-                            ReportPrinter.Invoke(StringTable.GetString(553675), 0, StringTable.GetString(644936), 0, StringTable.GetString(644997), 0, StringTable.GetString(645038), 0, StringTable.GetString(644980), 0, StringTable.GetString(1106908), 0, header)
+                            ReportPrinter.WriteRow(StringTable.GetString(553675), 0, StringTable.GetString(644936), 0, StringTable.GetString(644997), 0, StringTable.GetString(645038), 0, StringTable.GetString(644980), 0, StringTable.GetString(1106908), 0, header)
                         End If
                     Case 6
                         ReportPrinter.WriteRow("", 0, regression.Collab(regression.Xp), 0, "", 0, "", 0, StringTable.GetString(827985), 0, "", 0, "", 0, "", 0, header)
@@ -124,13 +124,13 @@ Partial Module RegressionMethods
                         ReportPrinter.WriteRow("", 0, regression.Collab(regression.Xp), 0, regression.Collab(regression.Yp), 0, regression.Collab(regression.Yp), 0, "", 0, labels(1), 0, labels(3), 0, header)
                         ReportPrinter.WriteRow(StringTable.GetString(553675), 0, StringTable.GetString(935387), 0, StringTable.GetString(1072033), 0, StringTable.GetString(1106807), 0, StringTable.GetString(57007), 0, labels(2), 0, labels(4), 0, header)
                     Case 13
-                        ReportPrinter.Invoke("", 0, StringTable.GetString(568862), 0, StringTable.GetString(128886), 0, StringTable.GetString(416322) & regression.AlphaCL & StringTable.GetString(29085), 0, StringTable.GetString(416393) & regression.AlphaCL & StringTable.GetString(29085), 0, header)
-                        ReportPrinter.Invoke(regression.Collab(regression.Xp), 0, regression.Collab(regression.Yp), 0, StringTable.GetString(340974), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, header)
-                        ReportPrinter.Invoke(StringTable.GetString(935387), 0, StringTable.GetString(1106807), 0, StringTable.GetString(1106824), 0, StringTable.GetString(1106862), 0, StringTable.GetString(1106862), 0, header)
+                        ReportPrinter.WriteRow("", 0, StringTable.GetString(568862), 0, StringTable.GetString(128886), 0, StringTable.GetString(416322) & regression.AlphaCL & StringTable.GetString(29085), 0, StringTable.GetString(416393) & regression.AlphaCL & StringTable.GetString(29085), 0, header)
+                        ReportPrinter.WriteRow(regression.Collab(regression.Xp), 0, regression.Collab(regression.Yp), 0, StringTable.GetString(340974), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, header)
+                        ReportPrinter.WriteRow(StringTable.GetString(935387), 0, StringTable.GetString(1106807), 0, StringTable.GetString(1106824), 0, StringTable.GetString(1106862), 0, StringTable.GetString(1106862), 0, header)
                     Case 14
-                        ReportPrinter.Invoke("", 0, StringTable.GetString(568862), 0, StringTable.GetString(128886), 0, StringTable.GetString(416322) & regression.AlphaCL & StringTable.GetString(29085), 0, StringTable.GetString(416393) & regression.AlphaCL & StringTable.GetString(29085), 0, header)
-                        ReportPrinter.Invoke(regression.Collab(regression.Xp), 0, regression.Collab(regression.Yp), 0, StringTable.GetString(340974), 0, StringTable.GetString(642780), 0, StringTable.GetString(642780), 0, header)
-                        ReportPrinter.Invoke(StringTable.GetString(935387), 0, StringTable.GetString(1106807), 0, StringTable.GetString(1106824), 0, StringTable.GetString(1106862), 0, StringTable.GetString(1106862), 0, header)
+                        ReportPrinter.WriteRow("", 0, StringTable.GetString(568862), 0, StringTable.GetString(128886), 0, StringTable.GetString(416322) & regression.AlphaCL & StringTable.GetString(29085), 0, StringTable.GetString(416393) & regression.AlphaCL & StringTable.GetString(29085), 0, header)
+                        ReportPrinter.WriteRow(regression.Collab(regression.Xp), 0, regression.Collab(regression.Yp), 0, StringTable.GetString(340974), 0, StringTable.GetString(642780), 0, StringTable.GetString(642780), 0, header)
+                        ReportPrinter.WriteRow(StringTable.GetString(935387), 0, StringTable.GetString(1106807), 0, StringTable.GetString(1106824), 0, StringTable.GetString(1106862), 0, StringTable.GetString(1106862), 0, header)
                 End Select
                 ' This runs after every model type, including unknown ones, so the closing
                 ' formatting call always follows the rows.

@@ -114,7 +114,7 @@ Namespace Reporting
                             _rowValues(5) = ValueFormatter.FormatValue(_currentRow.Pred.MeanLimits.Lower, _analysis.FmtY)
                             _rowValues(6) = ValueFormatter.FormatValue(_currentRow.Pred.MeanLimits.Upper, _analysis.FmtY)
 
-                            ReportPrinter.Invoke(_rowValues(1), _zeroIndex, _rowValues(2), _zeroIndex, _rowValues(3), _zeroIndex, _rowValues(4), _zeroIndex, _rowValues(5), _zeroIndex, _rowValues(6), _zeroIndex, _printTarget)
+                            ReportPrinter.WriteRow(_rowValues(1), _zeroIndex, _rowValues(2), _zeroIndex, _rowValues(3), _zeroIndex, _rowValues(4), _zeroIndex, _rowValues(5), _zeroIndex, _rowValues(6), _zeroIndex, _printTarget)
                         End If
                     Case 2
                         If _analysis.AllRows = 1 Or _currentRow.Actual = -1.7E+308 Then
@@ -130,7 +130,7 @@ Namespace Reporting
                             _rowValues(4) = ValueFormatter.FormatValue(_currentRow.Pred.PredLimits.SE, _analysis.FmtY)
                             _rowValues(5) = ValueFormatter.FormatValue(_currentRow.Pred.PredLimits.Lower, _analysis.FmtY)
                             _rowValues(6) = ValueFormatter.FormatValue(_currentRow.Pred.PredLimits.Upper, _analysis.FmtY)
-                            ReportPrinter.Invoke(_rowValues(1), _zeroIndex, _rowValues(2), _zeroIndex, _rowValues(3), _zeroIndex, _rowValues(4), _zeroIndex, _rowValues(5), _zeroIndex, _rowValues(6), _zeroIndex, _printTarget)
+                            ReportPrinter.WriteRow(_rowValues(1), _zeroIndex, _rowValues(2), _zeroIndex, _rowValues(3), _zeroIndex, _rowValues(4), _zeroIndex, _rowValues(5), _zeroIndex, _rowValues(6), _zeroIndex, _printTarget)
                         End If
                     Case 3
                         If _analysis.AllRows = 1 Or _currentRow.Actual = -1.7E+308 Then
@@ -153,7 +153,7 @@ Namespace Reporting
                                 _rowValues(5) = Abs(_currentRow.Pred.Residual / _currentRow.Actual) * 100 '      CV
                                 _rowValues(5) = ValueFormatter.FormatValue(_rowValues(5), _analysis.FmtT)
                             End If
-                            ReportPrinter.Invoke(_rowValues(1), _zeroIndex, _rowValues(2), _zeroIndex, _rowValues(3), _zeroIndex, _rowValues(4), _zeroIndex, _rowValues(5), _zeroIndex, _rowValues(6), _zeroIndex, _printTarget)
+                            ReportPrinter.WriteRow(_rowValues(1), _zeroIndex, _rowValues(2), _zeroIndex, _rowValues(3), _zeroIndex, _rowValues(4), _zeroIndex, _rowValues(5), _zeroIndex, _rowValues(6), _zeroIndex, _printTarget)
                         End If
                 End Select
                 ' Resetting the counter at the page limit or the last row makes the next printed

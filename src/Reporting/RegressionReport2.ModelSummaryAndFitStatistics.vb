@@ -23,7 +23,7 @@ Namespace Reporting
             ' The mean row appears only when the model has an intercept (NoInt = 0), and its
             ' degrees of freedom, 1 - NoInt, are then 1.
             If _analysis.Mdl.NoInt = 0 Then
-                ReportPrinter.Invoke(StringTable.GetString(387269), 0, 1 - _analysis.Mdl.NoInt, _zeroIndex, _
+                ReportPrinter.WriteRow(StringTable.GetString(387269), 0, 1 - _analysis.Mdl.NoInt, _zeroIndex, _
                     "", 0, ValueFormatter.FormatValue(_analysis.SSMean, _analysis.FmtMS), _zeroIndex, _
                     ValueFormatter.FormatValue(_analysis.SSMean, _analysis.FmtMS), _zeroIndex, _printTarget)
             End If
@@ -49,14 +49,14 @@ Namespace Reporting
 
             ' The error row shows the unexplained share, so RSquare 0.82 prints 0.18.
             If _analysis.RSquare >= 0 Then _rowValues(3) = ValueFormatter.FormatValue(1 - _analysis.RSquare, _analysis.FmtCorr) Else _rowValues(3) = ""
-            ReportPrinter.Invoke(StringTable.GetString(340974), 0, _analysis.DFe, _zeroIndex, _rowValues(3), _zeroIndex, _
+            ReportPrinter.WriteRow(StringTable.GetString(340974), 0, _analysis.DFe, _zeroIndex, _rowValues(3), _zeroIndex, _
                 ValueFormatter.FormatValue(_analysis.SSError, _analysis.FmtMS), _zeroIndex, _
                 ValueFormatter.FormatValue(_analysis.MSError, _analysis.FmtMS), _zeroIndex, _printTarget)
             If _analysis.Mdl.NoInt = 0 Then _rowValues(3) = StringTable.GetString(851282) Else _rowValues(3) = StringTable.GetString(553682)
 
             ' The total degrees of freedom are N - 1 with an intercept and N without one. For
             ' example, N = 20 gives 19 or 20.
-            ReportPrinter.Invoke(_rowValues(3), 0, _analysis.N + _analysis.Mdl.NoInt - 1, _zeroIndex, _
+            ReportPrinter.WriteRow(_rowValues(3), 0, _analysis.N + _analysis.Mdl.NoInt - 1, _zeroIndex, _
                 ValueFormatter.FormatValue(1, _analysis.FmtCorr), _zeroIndex, _
                 ValueFormatter.FormatValue(_analysis.SSTotal, _analysis.FmtMS), _zeroIndex, _
                 ValueFormatter.FormatValue(_analysis.MSTotal, _analysis.FmtMS), _zeroIndex, _printTarget)

@@ -19,7 +19,7 @@ Partial Friend NotInheritable Class RegressionReport2
       ' Prints eight rows of three columns: lag i, i+8 and i+16, covering lags 1 to 24, so
       ' SerialCorr must hold at least index 24.
       Do
-         Call ReportPrinter.Invoke(_currentIndex, _zeroIndex, ValueFormatter.FormatValue(_analysis.Mat.SerialCorr(_currentIndex), _analysis.FmtCorr), _zeroIndex, _
+         Call ReportPrinter.WriteRow(_currentIndex, _zeroIndex, ValueFormatter.FormatValue(_analysis.Mat.SerialCorr(_currentIndex), _analysis.FmtCorr), _zeroIndex, _
             _currentIndex + 8, _zeroIndex, ValueFormatter.FormatValue(_analysis.Mat.SerialCorr(_currentIndex + 8), _analysis.FmtCorr), _zeroIndex, _
             _currentIndex + 16, _zeroIndex, ValueFormatter.FormatValue(_analysis.Mat.SerialCorr(_currentIndex + 16), _analysis.FmtCorr), _zeroIndex, _printTarget)
          _currentIndex += 1
@@ -44,7 +44,7 @@ Partial Friend NotInheritable Class RegressionReport2
       _currentIndex = 1
 
       Do
-         Call ReportPrinter.Invoke(_currentIndex, _zeroIndex, ValueFormatter.FormatValue(_analysis.CO.SerialCorr(_currentIndex), _analysis.FmtCorr), _zeroIndex, _
+         Call ReportPrinter.WriteRow(_currentIndex, _zeroIndex, ValueFormatter.FormatValue(_analysis.CO.SerialCorr(_currentIndex), _analysis.FmtCorr), _zeroIndex, _
             _currentIndex + 8, _zeroIndex, ValueFormatter.FormatValue(_analysis.CO.SerialCorr(_currentIndex + 8), _analysis.FmtCorr), _zeroIndex, _
             _currentIndex + 16, _zeroIndex, ValueFormatter.FormatValue(_analysis.CO.SerialCorr(_currentIndex + 16), _analysis.FmtCorr), _zeroIndex, _printTarget)
          _currentIndex += 1

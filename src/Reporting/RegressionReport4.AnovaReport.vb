@@ -54,7 +54,7 @@ Partial Friend NotInheritable Class RegressionReport4
         ' freedom.
         If _regression.PureErrorDF > 0 Then
             ' Lack-of-fit df is error df minus pure-error df, e.g. 18 - 10 = 8.
-            ReportPrinter.Invoke(StringTable.GetString(953658), 0, CStr(_regression.df - _regression.PureErrorDF), _regression.Dbl, ValueFormatter.FormatValue(_regression.LOFSS, _regression.FmtSS), _regression.Dbl, ValueFormatter.FormatValue(_regression.LOFMS, _regression.FmtSS), _regression.Dbl, ValueFormatter.FormatValue(_regression.PureErrorF, _regression.FmtT), _regression.Dbl, ValueFormatter.FormatValue(_regression.PureErrorPr, _regression.FmtPr), _regression.Dbl, _document)
+            ReportPrinter.WriteRow(StringTable.GetString(953658), 0, CStr(_regression.df - _regression.PureErrorDF), _regression.Dbl, ValueFormatter.FormatValue(_regression.LOFSS, _regression.FmtSS), _regression.Dbl, ValueFormatter.FormatValue(_regression.LOFMS, _regression.FmtSS), _regression.Dbl, ValueFormatter.FormatValue(_regression.PureErrorF, _regression.FmtT), _regression.Dbl, ValueFormatter.FormatValue(_regression.PureErrorPr, _regression.FmtPr), _regression.Dbl, _document)
 
             ReportPrinter.WriteCells(StringTable.GetString(953687), 0, CStr(_regression.PureErrorDF), _regression.Dbl, ValueFormatter.FormatValue(_regression.PureErrorSS, _regression.FmtSS), _regression.Dbl, ValueFormatter.FormatValue(_regression.PureErrorMS, _regression.FmtSS), _regression.Dbl, _document)
 

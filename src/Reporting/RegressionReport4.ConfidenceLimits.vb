@@ -145,7 +145,7 @@ Partial Friend NotInheritable Class RegressionReport4
         ReportPrinter.WriteBlankLine(_document)
         ReportPrinter.ApplyTabStops(_rulers(15), _document)
         ReportPrinter.WriteCells(StringTable.GetString(929116), 0, StringTable.GetString(929187), 0, StringTable.GetString(929212), 0, StringTable.GetString(929305), 0, _document)
-        ReportPrinter.Invoke(StringTable.GetString(796405), 0, StringTable.GetString(811864), 0, StringTable.GetString(929338), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _document)
+        ReportPrinter.WriteRow(StringTable.GetString(796405), 0, StringTable.GetString(811864), 0, StringTable.GetString(929338), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _document)
         ReportPrinter.ApplyFormatting(_document, 0, 0)
     End Sub
 End Class

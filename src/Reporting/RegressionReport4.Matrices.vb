@@ -32,17 +32,17 @@ Namespace Reporting
                 ReportPrinter.ApplyFormatting(_document, 0, 0)
                 ' Label cells pass 0, while every value cell uses FmtMat for formatting and Dbl as
                 ' its option.
-                ReportPrinter.Invoke(StringTable.GetString(5586), 0, ValueFormatter.FormatValue(_regression.XX(0, 0), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XX(0, 1), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XX(0, 2), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XXI(0, 0), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XXI(0, 1), _regression.FmtMat), _regression.Dbl, _document)
-                ReportPrinter.Invoke(StringTable.GetString(28070), 0, ValueFormatter.FormatValue(_regression.XX(1, 0), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XX(1, 1), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XX(1, 2), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XXI(1, 0), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XXI(1, 1), _regression.FmtMat), _regression.Dbl, _document)
+                ReportPrinter.WriteRow(StringTable.GetString(5586), 0, ValueFormatter.FormatValue(_regression.XX(0, 0), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XX(0, 1), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XX(0, 2), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XXI(0, 0), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XXI(0, 1), _regression.FmtMat), _regression.Dbl, _document)
+                ReportPrinter.WriteRow(StringTable.GetString(28070), 0, ValueFormatter.FormatValue(_regression.XX(1, 0), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XX(1, 1), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XX(1, 2), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XXI(1, 0), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XXI(1, 1), _regression.FmtMat), _regression.Dbl, _document)
                 ' The inverse columns stop at index 1, so the index-2 row carries only the XX(2,2)
                 ' diagonal and leaves the other cells blank.
-                ReportPrinter.Invoke(StringTable.GetString(953510), 0, "", _regression.Dbl, "", _regression.Dbl, ValueFormatter.FormatValue(_regression.XX(2, 2), _regression.FmtMat), _regression.Dbl, "", _regression.Dbl, "", _regression.Dbl, _document)
+                ReportPrinter.WriteRow(StringTable.GetString(953510), 0, "", _regression.Dbl, "", _regression.Dbl, ValueFormatter.FormatValue(_regression.XX(2, 2), _regression.FmtMat), _regression.Dbl, "", _regression.Dbl, "", _regression.Dbl, _document)
 
                 ' Determinant of the 2x2 top-left block of the inverse, printed beside Det. For
                 ' XXI(0,0)=2, XXI(0,1)=1, XXI(1,0)=1 and XXI(1,1)=3 it is 2*3 - 1*1 = 5.
                 Offset = _regression.XXI(0, 0) * _regression.XXI(1, 1) - _regression.XXI(1, 0) * _regression.XXI(0, 1)
 
-                ReportPrinter.Invoke(StringTable.GetString(832979), 0, "", 0, ValueFormatter.FormatValue(_regression.Det, _regression.FmtMat), _regression.Dbl, "", 0, "", 0, ValueFormatter.FormatValue(Offset, _regression.FmtMat), _regression.Dbl, _document)
+                ReportPrinter.WriteRow(StringTable.GetString(832979), 0, "", 0, ValueFormatter.FormatValue(_regression.Det, _regression.FmtMat), _regression.Dbl, "", 0, "", 0, ValueFormatter.FormatValue(Offset, _regression.FmtMat), _regression.Dbl, _document)
 
             Else
                 ReportPrinter.WriteCells("", 0, StringTable.GetString(953496), 0, StringTable.GetString(953503), 0, StringTable.GetString(649146), 0, _document)

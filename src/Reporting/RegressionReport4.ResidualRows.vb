@@ -515,13 +515,13 @@ Namespace Reporting
                             End If
                             OutputLevel = ReportSettings.PageLayout.CurrentPage
                             ' Cases 13 and 14 have no row-number column. They print five columns
-                            ' through ReportPrinter.Invoke instead of WriteRow.
+                            ' through the five-cell form of WriteRow.
                             LabelArray(1) = ValueFormatter.FormatValue(CurrentRow.XValues, _regression.FmtX)
                             LabelArray(2) = ValueFormatter.FormatValue(CurrentRow.SelectedItem, _regression.FmtY)
                             LabelArray(3) = ValueFormatter.FormatValue(CDbl(CurrentRow.MeanLimits.StdError), _regression.FmtSE)
                             LabelArray(4) = ValueFormatter.FormatValue(CDbl(CurrentRow.MeanLimits.Lower), _regression.FmtY)
                             LabelArray(5) = ValueFormatter.FormatValue(CDbl(CurrentRow.MeanLimits.Upper), _regression.FmtY)
-                            ReportPrinter.Invoke(LabelArray(1), _regression.Dbl, LabelArray(2), _regression.Dbl, LabelArray(3), _regression.Dbl, LabelArray(4), _regression.Dbl, LabelArray(5), _regression.Dbl, _document)
+                            ReportPrinter.WriteRow(LabelArray(1), _regression.Dbl, LabelArray(2), _regression.Dbl, LabelArray(3), _regression.Dbl, LabelArray(4), _regression.Dbl, LabelArray(5), _regression.Dbl, _document)
                         End If
 
                     Case 14
@@ -535,7 +535,7 @@ Namespace Reporting
                             LabelArray(3) = ValueFormatter.FormatValue(CDbl(CurrentRow.IndividualLimits.StdError), _regression.FmtSE)
                             LabelArray(4) = ValueFormatter.FormatValue(CDbl(CurrentRow.IndividualLimits.Lower), _regression.FmtY)
                             LabelArray(5) = ValueFormatter.FormatValue(CDbl(CurrentRow.IndividualLimits.Upper), _regression.FmtY)
-                            ReportPrinter.Invoke(LabelArray(1), _regression.Dbl, LabelArray(2), _regression.Dbl, LabelArray(3), _regression.Dbl, LabelArray(4), _regression.Dbl, LabelArray(5), _regression.Dbl, _document)
+                            ReportPrinter.WriteRow(LabelArray(1), _regression.Dbl, LabelArray(2), _regression.Dbl, LabelArray(3), _regression.Dbl, LabelArray(4), _regression.Dbl, LabelArray(5), _regression.Dbl, _document)
                         End If
                 End Select
 

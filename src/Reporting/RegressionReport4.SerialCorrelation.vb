@@ -18,8 +18,8 @@ Namespace Reporting
             Call ReportPrinter.AddSectionEntry(21, 21, _sectionCount, _sectionLists)
             Call ReportPrinter.ApplyTabStops(_rulers(10), _document)
             Call ReportPrinter.ApplyFormatting(_document, 1, 1)
-            Call ReportPrinter.Invoke("", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, _document)
-            Call ReportPrinter.Invoke(StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, _document)
+            Call ReportPrinter.WriteRow("", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, _document)
+            Call ReportPrinter.WriteRow(StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, _document)
             Call ReportPrinter.ApplyFormatting(_document, 0, 0)
 
             Call ReportPrinter.ApplyTabStops(_rulers(11), _document)
@@ -45,7 +45,7 @@ Namespace Reporting
                 If SectionValues(VariableIndex + 16) <> -1.7E+308 Then
                     If (Math.Abs(RegressionMethods.ComputeFisherZStatistic(SectionValues(VariableIndex + 16), _regression.N - VariableIndex - 16)) > 1.645) Then LabelArray(3) = LabelArray(3) & StringTable.GetString(193246)
                 End If
-                Call ReportPrinter.Invoke(VariableIndex, _regression.Dbl, LabelArray(1), _regression.Dbl, VariableIndex + 8, _regression.Dbl, LabelArray(2), _regression.Dbl, VariableIndex + 16, _regression.Dbl, LabelArray(3), _regression.Dbl, _document)
+                Call ReportPrinter.WriteRow(VariableIndex, _regression.Dbl, LabelArray(1), _regression.Dbl, VariableIndex + 8, _regression.Dbl, LabelArray(2), _regression.Dbl, VariableIndex + 16, _regression.Dbl, LabelArray(3), _regression.Dbl, _document)
             Next VariableIndex
             Call ReportPrinter.WriteBlankLine(_document)
             If (_regression.Notes = 1) Then Call RegressionMethods.WriteReportSection(15, _document)

@@ -100,7 +100,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
                 Messages(45), 0, Messages(42), 0, ReportHeader)
 
                 ReportPrinter.ApplyFormatting(ReportHeader, 1, 1)
-                ReportPrinter.Invoke(Messages(7), 0, Messages(43), 0, _
+                ReportPrinter.WriteRow(Messages(7), 0, Messages(43), 0, _
                 Messages(46), 0, Messages(43), 0, StringTable.GetString(1182245), 0, ReportHeader)
 
                 ReportPrinter.ApplyFormatting(ReportHeader, 0, 0)
@@ -144,7 +144,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
                 End If
             End If
 
-            ReportPrinter.Invoke(GroupNames(RowCursor), 0, CellBuffer(1), ZeroValue, CellBuffer(2), ZeroValue, CellBuffer(3), ZeroValue, _
+            ReportPrinter.WriteRow(GroupNames(RowCursor), 0, CellBuffer(1), ZeroValue, CellBuffer(2), ZeroValue, CellBuffer(3), ZeroValue, _
             CellBuffer(4), ZeroValue, ReportHeader)
 
             ' Unlike the first table, no summary rows are printed here; the page just ends with

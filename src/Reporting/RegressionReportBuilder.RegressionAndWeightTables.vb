@@ -12,9 +12,9 @@ Partial Friend NotInheritable Class RegressionReportBuilder
 		ReportPrinter.AddSectionEntry(152, 2, TableNumber, SectionList)
 		ReportPrinter.ApplyTabStops(RulerList(4), ReportHeader)
 		ReportPrinter.ApplyFormatting(ReportHeader, 1, 0)
-		ReportPrinter.Invoke("", 0, "", 0, Messages(163), 0, Messages(18), 0, "", 0, Messages(161), 0, ReportHeader)
+		ReportPrinter.WriteRow("", 0, "", 0, Messages(163), 0, Messages(18), 0, "", 0, Messages(161), 0, ReportHeader)
 		ReportPrinter.ApplyFormatting(ReportHeader, 1, 1)
-		ReportPrinter.Invoke(Messages(10), 0, Messages(17), 0, Messages(164), 0, Messages(165), 0, Messages(33), 0, Messages(28), 0, ReportHeader)
+		ReportPrinter.WriteRow(Messages(10), 0, Messages(17), 0, Messages(164), 0, Messages(165), 0, Messages(33), 0, Messages(28), 0, ReportHeader)
 		ReportPrinter.ApplyFormatting(ReportHeader, 0, 0)
 		' Mean-correction term: squared mean times total weight, e.g. mean 3 and weight total 10
 		' give 90.
@@ -41,7 +41,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
 		Else
 			CoefficientOfVariation = 0
 		End If
-		ReportPrinter.Invoke(Messages(19), 0, MaxIndex, ZeroValue, SumOfSquares, ZeroValue, MeanValue, ZeroValue, ValueFormatter.FormatValue(Ratio, StringTable.GetString(894553)), ZeroValue, ValueFormatter.FormatValue(Residual, StringTable.GetString(892355)), ZeroValue, ReportHeader)
+		ReportPrinter.WriteRow(Messages(19), 0, MaxIndex, ZeroValue, SumOfSquares, ZeroValue, MeanValue, ZeroValue, ValueFormatter.FormatValue(Ratio, StringTable.GetString(894553)), ZeroValue, ValueFormatter.FormatValue(Residual, StringTable.GetString(892355)), ZeroValue, ReportHeader)
 		ReportPrinter.WriteCells(Messages(24), 0, DegreesOfFreedom, ZeroValue, StdError, ZeroValue, Variance, ZeroValue, ReportHeader)
 		' Total row uses ColumnNumber - 1 degrees of freedom, e.g. a total of 200 over 11
 		' observations gives a mean square of 20.
@@ -71,7 +71,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
 		ReportPrinter.ApplyFormatting(ReportHeader, 1, 0)
 		ReportPrinter.WriteCells("", 0, "", 0, "", 0, Messages(23), 0, ReportHeader)
 		ReportPrinter.ApplyFormatting(ReportHeader, 1, 1)
-		ReportPrinter.Invoke(Messages(7), 0, Messages(9), 0, Messages(18), 0, Messages(20), 0, Messages(168), 0, Messages(169), 0, ReportHeader)
+		ReportPrinter.WriteRow(Messages(7), 0, Messages(9), 0, Messages(18), 0, Messages(20), 0, Messages(168), 0, Messages(169), 0, ReportHeader)
 		ReportPrinter.ApplyFormatting(ReportHeader, 0, 0)
 		For RowCursor = 1 To TargetIndex
 			Global.Reporting.MatrixPrinter.MapToBlockIndex(RowCursor, RowCursor, RowIndex, ColumnIndex)
@@ -80,7 +80,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
 			MinimumValue = -1.7e+308
 			' E.g. a diagonal of 18 with ColumnNumber 10 gives Sqrt(2), about 1.414.
 			If CorrelationMatrix(RowIndex, ColumnIndex) > 0 And ColumnNumber > 1 Then MinimumValue = Math.Sqrt(CorrelationMatrix(RowIndex, ColumnIndex) / (ColumnNumber - 1))
-			ReportPrinter.Invoke(GroupNames(RowCursor), 0, ColumnNumber, ZeroValue, ColumnMeans(RowCursor), ZeroValue, MinimumValue, ZeroValue, LowerBounds(RowCursor), ZeroValue, UpperBounds(RowCursor), ZeroValue, ReportHeader)
+			ReportPrinter.WriteRow(GroupNames(RowCursor), 0, ColumnNumber, ZeroValue, ColumnMeans(RowCursor), ZeroValue, MinimumValue, ZeroValue, LowerBounds(RowCursor), ZeroValue, UpperBounds(RowCursor), ZeroValue, ReportHeader)
 		Next
 		ReportPrinter.WriteBlankLine(ReportHeader)
 	End Sub

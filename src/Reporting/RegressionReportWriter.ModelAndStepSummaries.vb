@@ -62,13 +62,13 @@ Partial Friend NotInheritable Class RegressionReportWriter
                 Call ReportPrinter.WriteSectionTitle(StringTable.GetString(867053), 0, Document)
 
                 Call ReportPrinter.ApplyFormatting(Document, 1, 1)
-                Call ReportPrinter.Invoke(StringTable.GetString(553478), 0, StringTable.GetString(119935), 0, StringTable.GetString(912675), 0, _
+                Call ReportPrinter.WriteRow(StringTable.GetString(553478), 0, StringTable.GetString(119935), 0, StringTable.GetString(912675), 0, _
                                  StringTable.GetString(1072803), 0, StringTable.GetString(1072820), 0, Document)
 
-                Call ReportPrinter.Invoke(StringTable.GetString(584088), 0, StringTable.GetString(119935), 0, StringTable.GetString(1072849), 0, _
+                Call ReportPrinter.WriteRow(StringTable.GetString(584088), 0, StringTable.GetString(119935), 0, StringTable.GetString(1072849), 0, _
                                  StringTable.GetString(1072849), 0, StringTable.GetString(1072849), 0, Document)
 
-                Call ReportPrinter.Invoke(StringTable.GetString(892678), 0, StringTable.GetString(797856), 0, StringTable.GetString(1072874), 0, _
+                Call ReportPrinter.WriteRow(StringTable.GetString(892678), 0, StringTable.GetString(797856), 0, StringTable.GetString(1072874), 0, _
                                  StringTable.GetString(1072874), 0, StringTable.GetString(1072895), 0, Document)
 
                 Call ReportPrinter.ApplyFormatting(Document, 0, 0)
@@ -120,12 +120,12 @@ Partial Friend NotInheritable Class RegressionReportWriter
             If Len(RowValues(1)) > ML.SkipChars Then
 
                 Call ReportPrinter.WriteCells(RowValues(1), 0, Document)
-                Call ReportPrinter.Invoke("", 0, RowValues(2), 0, RowValues(3), _
+                Call ReportPrinter.WriteRow("", 0, RowValues(2), 0, RowValues(3), _
                        ColumnGap, RowValues(4), ColumnGap, RowValues(5), _
                        ColumnGap, RowValues(6), ColumnGap, Document)
             Else
 
-                Call ReportPrinter.Invoke(RowValues(1), 0, RowValues(2), _
+                Call ReportPrinter.WriteRow(RowValues(1), 0, RowValues(2), _
                        ColumnGap, RowValues(3), _
                        ColumnGap, RowValues(4), ColumnGap, RowValues(5), _
                        ColumnGap, RowValues(6), ColumnGap, Document)

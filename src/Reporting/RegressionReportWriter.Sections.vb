@@ -100,12 +100,12 @@ Partial Friend NotInheritable Class RegressionReportWriter
             If RowsOnPage = 0 Then
                 OpenSection(9, _labels(9), _rulers(9))
                 ReportPrinter.ApplyFormatting(Document, 1, 1)
-                ReportPrinter.Invoke(StringTable.GetString(553675), 0, d.YName, 0, StringTable.GetString(1341745), 0, StringTable.GetString(1341760), 0, StringTable.GetString(1327717), 0, Document)
+                ReportPrinter.WriteRow(StringTable.GetString(553675), 0, d.YName, 0, StringTable.GetString(1341745), 0, StringTable.GetString(1341760), 0, StringTable.GetString(1327717), 0, Document)
                 ReportPrinter.ApplyFormatting(Document, 0, 0)
             End If
             RowsOnPage += 1
             With _dataRows(row)
-                ReportPrinter.Invoke(.Row, 0, ValueFormatter.FormatValue(.Y, NumberFormats(7)), ColumnGap, ValueFormatter.FormatValue(.XExp, NumberFormats(9)), ColumnGap, ValueFormatter.FormatValue(.Res, NumberFormats(9)), ColumnGap, ValueFormatter.FormatValue(.Resw, NumberFormats(9)), ColumnGap, Document)
+                ReportPrinter.WriteRow(.Row, 0, ValueFormatter.FormatValue(.Y, NumberFormats(7)), ColumnGap, ValueFormatter.FormatValue(.XExp, NumberFormats(9)), ColumnGap, ValueFormatter.FormatValue(.Res, NumberFormats(9)), ColumnGap, ValueFormatter.FormatValue(.Resw, NumberFormats(9)), ColumnGap, Document)
             End With
             If RowsOnPage = ReportSettings.PageLayout.PageLimit Then RowsOnPage = 0
         Next row

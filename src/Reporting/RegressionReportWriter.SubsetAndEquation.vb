@@ -23,8 +23,8 @@ Partial Friend NotInheritable Class RegressionReportWriter
 				Call ReportPrinter.WriteSectionTitle(StringTable.GetString(867281), 0, Document)
 				ReportPrinter.WriteBlankLine(Document)
 				ReportPrinter.ApplyTabStops(_rulers(8), Document)
-				ReportPrinter.Invoke(StringTable.GetString(840588), 0, StringTable.GetString(843027), 0, StringTable.GetString(1073079), 0, "", 0, "", 0, Document)
-				ReportPrinter.Invoke(StringTable.GetString(951249), 0, StringTable.GetString(843034), 0, StringTable.GetString(650404), 0, StringTable.GetString(950567), 0, StringTable.GetString(1073094), 0, Document)
+				ReportPrinter.WriteRow(StringTable.GetString(840588), 0, StringTable.GetString(843027), 0, StringTable.GetString(1073079), 0, "", 0, "", 0, Document)
+				ReportPrinter.WriteRow(StringTable.GetString(951249), 0, StringTable.GetString(843034), 0, StringTable.GetString(650404), 0, StringTable.GetString(950567), 0, StringTable.GetString(1073094), 0, Document)
 				Call ReportPrinter.ApplyFormatting(Document, 0, 0)
 			End If
 			RowsOnPage = RowsOnPage + 1
@@ -50,7 +50,7 @@ Partial Friend NotInheritable Class RegressionReportWriter
 				RowValues(5) = ValueFormatter.FormatValue(criterion, NumberFormats(11))
 			End If
 
-            Call ReportPrinter.Invoke(RowValues(1), 0, RowValues(2), ColumnGap, RowValues(3), ColumnGap, RowValues(4), ColumnGap, RowValues(5), ColumnGap, Document)
+            Call ReportPrinter.WriteRow(RowValues(1), 0, RowValues(2), ColumnGap, RowValues(3), ColumnGap, RowValues(4), ColumnGap, RowValues(5), ColumnGap, Document)
 			' Resetting the count makes the next row start a new page with its headings.
 			If RowsOnPage = ReportSettings.PageLayout.PageLimit Then RowsOnPage = 0
 			' The table never runs past the active X count, even when SSMaxVars is larger.

@@ -44,9 +44,9 @@ Partial Friend NotInheritable Class RegressionReportWriter
                 NERange = New Double() {0, 0.5, 2.1, 1.2, 1.2, 1.2, 1.1, 1.1, 0.4}
                 ReportPrinter.BuildRulerFromSpacing(rti, ColumnGap, NERange, SCol)
                 ReportPrinter.ApplyTabStops(rti, Document)
-                ReportPrinter.Invoke(StringTable.GetString(340985), 0, StringTable.GetString(951361), 0, StringTable.GetString(1072447), 0, StringTable.GetString(416322) & d.CcStr & StringTable.GetString(29085), 0, StringTable.GetString(416393) & d.CcStr & StringTable.GetString(29085), 0, Document)
-                ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(951446), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, Document)
-                ReportPrinter.Invoke(StringTable.GetString(951465), 0, StringTable.GetString(951488), 0, StringTable.GetString(951543), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, Document)
+                ReportPrinter.WriteRow(StringTable.GetString(340985), 0, StringTable.GetString(951361), 0, StringTable.GetString(1072447), 0, StringTable.GetString(416322) & d.CcStr & StringTable.GetString(29085), 0, StringTable.GetString(416393) & d.CcStr & StringTable.GetString(29085), 0, Document)
+                ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(951446), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, Document)
+                ReportPrinter.WriteRow(StringTable.GetString(951465), 0, StringTable.GetString(951488), 0, StringTable.GetString(951543), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, Document)
                 ReportPrinter.ApplyFormatting(Document, 0, 0)
             End If
             RowsOnPage = RowsOnPage + 1
@@ -100,9 +100,9 @@ Partial Friend NotInheritable Class RegressionReportWriter
             ' next line under an empty first cell.
             If Len(RowValues(1)) > d.SkipChars Then
                 ReportPrinter.WriteCells(RowValues(1), 0, Document)
-                ReportPrinter.Invoke("", 0, RowValues(2), ColumnGap, RowValues(3), ColumnGap, RowValues(4), ColumnGap, RowValues(5), ColumnGap, Document)
+                ReportPrinter.WriteRow("", 0, RowValues(2), ColumnGap, RowValues(3), ColumnGap, RowValues(4), ColumnGap, RowValues(5), ColumnGap, Document)
             Else
-                ReportPrinter.Invoke(RowValues(1), 0, RowValues(2), ColumnGap, RowValues(3), ColumnGap, RowValues(4), ColumnGap, RowValues(5), ColumnGap, Document)
+                ReportPrinter.WriteRow(RowValues(1), 0, RowValues(2), ColumnGap, RowValues(3), ColumnGap, RowValues(4), ColumnGap, RowValues(5), ColumnGap, Document)
             End If
             ' The count also resets after the last predictor, so the next pass through this
             ' routine starts with headings.
@@ -140,10 +140,10 @@ Partial Friend NotInheritable Class RegressionReportWriter
                 ReportPrinter.ApplyFormatting(Document, 1, 1)
                 ReportPrinter.WriteSectionTitle(StringTable.GetString(654051), 0, Document)
                 ReportPrinter.ApplyFormatting(Document, 1, 1)
-                ReportPrinter.Invoke(StringTable.GetString(553478), 0, StringTable.GetString(119935), 0, StringTable.GetString(913449), 0, StringTable.GetString(950825), 0, StringTable.GetString(894855), 0, Document)
-                ReportPrinter.Invoke(StringTable.GetString(553478), 0, StringTable.GetString(119935), 0, StringTable.GetString(913449), 0, StringTable.GetString(959395), 0, StringTable.GetString(894855), 0, Document)
-                ReportPrinter.Invoke(StringTable.GetString(584088), 0, StringTable.GetString(119935), 0, StringTable.GetString(913449), 0, StringTable.GetString(950956), 0, StringTable.GetString(894855), 0, Document)
-                ReportPrinter.Invoke(StringTable.GetString(892678), 0, StringTable.GetString(797856), 0, StringTable.GetString(950567), 0, StringTable.GetString(950992), 0, StringTable.GetString(817308), 0, Document)
+                ReportPrinter.WriteRow(StringTable.GetString(553478), 0, StringTable.GetString(119935), 0, StringTable.GetString(913449), 0, StringTable.GetString(950825), 0, StringTable.GetString(894855), 0, Document)
+                ReportPrinter.WriteRow(StringTable.GetString(553478), 0, StringTable.GetString(119935), 0, StringTable.GetString(913449), 0, StringTable.GetString(959395), 0, StringTable.GetString(894855), 0, Document)
+                ReportPrinter.WriteRow(StringTable.GetString(584088), 0, StringTable.GetString(119935), 0, StringTable.GetString(913449), 0, StringTable.GetString(950956), 0, StringTable.GetString(894855), 0, Document)
+                ReportPrinter.WriteRow(StringTable.GetString(892678), 0, StringTable.GetString(797856), 0, StringTable.GetString(950567), 0, StringTable.GetString(950992), 0, StringTable.GetString(817308), 0, Document)
                 ReportPrinter.ApplyFormatting(Document, 0, 0)
             End If
             RowsOnPage = RowsOnPage + 1
@@ -191,9 +191,9 @@ Partial Friend NotInheritable Class RegressionReportWriter
             End If
             If Len(RowValues(1)) > d.SkipChars Then
                 ReportPrinter.WriteCells(RowValues(1), 0, Document)
-                ReportPrinter.Invoke("", 0, RowValues(2), 0, RowValues(3), ColumnGap, RowValues(4), ColumnGap, RowValues(5), ColumnGap, RowValues(6), ColumnGap, Document)
+                ReportPrinter.WriteRow("", 0, RowValues(2), 0, RowValues(3), ColumnGap, RowValues(4), ColumnGap, RowValues(5), ColumnGap, RowValues(6), ColumnGap, Document)
             Else
-                ReportPrinter.Invoke(RowValues(1), 0, RowValues(2), ColumnGap, RowValues(3), ColumnGap, RowValues(4), ColumnGap, RowValues(5), ColumnGap, RowValues(6), ColumnGap, Document)
+                ReportPrinter.WriteRow(RowValues(1), 0, RowValues(2), ColumnGap, RowValues(3), ColumnGap, RowValues(4), ColumnGap, RowValues(5), ColumnGap, RowValues(6), ColumnGap, Document)
             End If
             ' On this report the heading count resets only while i is below NumTerms. Reaching the
             ' limit on the last two rows does not start a new heading.

@@ -341,7 +341,7 @@ Module RegressionReports
                         Call ReportPrinter.SetRulerSixTabStops(R(2), 7, 0.5, 2.0, 3.25, 4.5, 5.75, 7.0, 7.25, 0, 1, 1, 1, 1, 1, 1)
                         Call ReportPrinter.ApplyTabStops(R(2), Ht)
                         Call ReportPrinter.WriteCells(StringTable.GetString(908445), 0, StringTable.GetString(57007), 0, Ht)
-                        Call ReportPrinter.Invoke(StringTable.GetString(808514), 0, StringTable.GetString(647295), 0, bh(1), 0, bh(2), 0, bh(3), 0, bh(4), 0, Ht)
+                        Call ReportPrinter.WriteRow(StringTable.GetString(808514), 0, StringTable.GetString(647295), 0, bh(1), 0, bh(2), 0, bh(3), 0, bh(4), 0, Ht)
                         Call ReportPrinter.ApplyFormatting(Ht, 0, 0)
                         f = 1
                     End If
@@ -371,7 +371,7 @@ Module RegressionReports
                         spaces = 1
                     End If
                     If (spaces = 1) Then
-                        Call ReportPrinter.Invoke(k, gf.Dbl, ValueFormatter.FormatValue(GP(e).CI(k).SSError, gf.FmtSS), gf.Dbl, bh(1), gf.Dbl, bh(2), gf.Dbl, bh(3), gf.Dbl, bh(4), gf.Dbl, Ht)
+                        Call ReportPrinter.WriteRow(k, gf.Dbl, ValueFormatter.FormatValue(GP(e).CI(k).SSError, gf.FmtSS), gf.Dbl, bh(1), gf.Dbl, bh(2), gf.Dbl, bh(3), gf.Dbl, bh(4), gf.Dbl, Ht)
                     End If
                     ' The heading block runs whenever f is 0, so anything that returns f to 0
                     ' repeats the headings.
@@ -394,8 +394,8 @@ Module RegressionReports
                 Call ReportPrinter.SetRulerSixTabStops(R(2), 5, 0.5, 2.25, 3.75, 5.0, 6.25, 7.0, 7.5, 0, 1, 1, 1, 1, 1, 1)
                 Call ReportPrinter.ApplyTabStops(R(2), Ht)
                 Call ReportPrinter.ApplyFormatting(Ht, 1, 1)
-                Call ReportPrinter.Invoke(StringTable.GetString(796405), 0, StringTable.GetString(796405), 0, StringTable.GetString(811881), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, Ht)
-                Call ReportPrinter.Invoke(StringTable.GetString(437238), 0, StringTable.GetString(811864), 0, StringTable.GetString(412105), 0, _
+                Call ReportPrinter.WriteRow(StringTable.GetString(796405), 0, StringTable.GetString(796405), 0, StringTable.GetString(811881), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, Ht)
+                Call ReportPrinter.WriteRow(StringTable.GetString(437238), 0, StringTable.GetString(811864), 0, StringTable.GetString(412105), 0, _
                               Format(100.0 * (1.0 - GP(e).Alpha), "") & StringTable.GetString(912713), 0, _
                               Format(100.0 * (1.0 - GP(e).Alpha), "") & StringTable.GetString(912713), 0, Ht)
                 Call ReportPrinter.ApplyFormatting(Ht, 0, 0)
@@ -421,7 +421,7 @@ Module RegressionReports
                         bh(3) = ValueFormatter.FormatValue(GP(e).Beta(j) - temp * GP(e).StdErr(j), gf.FmtB)
                         bh(4) = ValueFormatter.FormatValue(GP(e).Beta(j) + temp * GP(e).StdErr(j), gf.FmtB)
                     End If
-                    Call ReportPrinter.Invoke(GP(e).BName(j), 0, bh(1), gf.Dbl, bh(2), gf.Dbl, bh(3), gf.Dbl, bh(4), gf.Dbl, Ht)
+                    Call ReportPrinter.WriteRow(GP(e).BName(j), 0, bh(1), gf.Dbl, bh(2), gf.Dbl, bh(3), gf.Dbl, bh(4), gf.Dbl, Ht)
                 Next j
                 Call ReportPrinter.WriteBlankLine(Ht)
 
@@ -548,8 +548,8 @@ Module RegressionReports
                         Call ReportPrinter.SetRulerSixTabStops(R(2), 7, 0.5, 1.75, 2.75, 3.75, 4.75, 5.75, 6.75, 0, 1, 1, 1, 1, 1, 1)
                         Call ReportPrinter.ApplyTabStops(R(2), Ht)
                         Call ReportPrinter.ApplyFormatting(Ht, 1, 1)
-                        Call ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, StringTable.GetString(416322) & gf.CLAlpha, 0, StringTable.GetString(416393) & gf.CLAlpha, 0, Ht)
-                        Call ReportPrinter.Invoke(StringTable.GetString(553675), 0, "", 0, "", 0, StringTable.GetString(568862), 0, StringTable.GetString(927868), 0, StringTable.GetString(927868), 0, Ht)
+                        Call ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, StringTable.GetString(416322) & gf.CLAlpha, 0, StringTable.GetString(416393) & gf.CLAlpha, 0, Ht)
+                        Call ReportPrinter.WriteRow(StringTable.GetString(553675), 0, "", 0, "", 0, StringTable.GetString(568862), 0, StringTable.GetString(927868), 0, StringTable.GetString(927868), 0, Ht)
                         Call ReportPrinter.WriteRow(StringTable.GetString(808514), 0, ReportSettings.Columns(gf.XVar), 0, ReportSettings.Columns(gf.YVar), 0, StringTable.GetString(340963), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, StringTable.GetString(57007), 0, Ht)
                         Call ReportPrinter.ApplyFormatting(Ht, 0, 0)
                     End If
@@ -827,15 +827,15 @@ Module RegressionReports
                 Call ReportPrinter.WriteBlankLine(Ht)
                 Call ReportPrinter.SetRulerSixTabStops(R(2), 7, 0.5, 2.0, 3.3, 4.1, 5.0, 6.3, 7.0, 0, 1, 1, 1, 1, 1, 1)
                 Call ReportPrinter.ApplyTabStops(R(2), Ht)
-                Call ReportPrinter.Invoke(StringTable.GetString(928181), 0, "", 0, "", 0, "", 0, StringTable.GetString(351876), 0, Ht)
-                Call ReportPrinter.Invoke(StringTable.GetString(928194), 0, StringTable.GetString(797856), 0, StringTable.GetString(799415), 0, StringTable.GetString(928207), 0, StringTable.GetString(845474), 0, Ht)
+                Call ReportPrinter.WriteRow(StringTable.GetString(928181), 0, "", 0, "", 0, "", 0, StringTable.GetString(351876), 0, Ht)
+                Call ReportPrinter.WriteRow(StringTable.GetString(928194), 0, StringTable.GetString(797856), 0, StringTable.GetString(799415), 0, StringTable.GetString(928207), 0, StringTable.GetString(845474), 0, Ht)
                 Call ReportPrinter.ApplyFormatting(Ht, 0, 0)
                 ReDim bh(7)
                 bh(1) = NParms
                 bh(2) = ValueFormatter.FormatValue(SSModel, gf.FmtSS)
                 bh(3) = ValueFormatter.FormatValue(Ftest, StringTable.GetString(562005))
                 bh(4) = ValueFormatter.FormatValue(Pval, gf.FmtPr)
-                Call ReportPrinter.Invoke(StringTable.GetString(352854), 0, bh(1), gf.Dbl, bh(2), gf.Dbl, bh(3), gf.Dbl, bh(4), gf.Dbl, Ht)
+                Call ReportPrinter.WriteRow(StringTable.GetString(352854), 0, bh(1), gf.Dbl, bh(2), gf.Dbl, bh(3), gf.Dbl, bh(4), gf.Dbl, Ht)
                 ReDim bh(7)
                 bh(1) = SubS1
                 bh(2) = ValueFormatter.FormatValue(MSE, gf.FmtSS)
@@ -1017,7 +1017,7 @@ Module RegressionReports
                 Call ReportPrinter.SetRulerSixTabStops(R(2), 7, 0.5, 3.1, 3.2, 5.35, 6.7, 6.75, 7.0, 0, 1, 0, 1, 1, 1, 1)
                 Call ReportPrinter.ApplyTabStops(R(2), Ht)
                 Call ReportPrinter.WriteCells(StringTable.GetString(929116), 0, StringTable.GetString(929187), 0, StringTable.GetString(929212), 0, StringTable.GetString(929305), 0, Ht)
-                Call ReportPrinter.Invoke(StringTable.GetString(796405), 0, StringTable.GetString(811864), 0, StringTable.GetString(929338), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, Ht)
+                Call ReportPrinter.WriteRow(StringTable.GetString(796405), 0, StringTable.GetString(811864), 0, StringTable.GetString(929338), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, Ht)
                 Call ReportPrinter.ApplyFormatting(Ht, 0, 0)
         End Select
     End Sub

@@ -132,9 +132,9 @@ Partial Friend NotInheritable Class ReportBuilder11
                 Call ReportPrinter.ApplyFormatting(_header, 1, 1)
                 Call ReportPrinter.WriteSectionTitle(StringTable.GetString(865318), 0, _header)
                 Call ReportPrinter.ApplyTabStops(Ruler, _header)
-                Call ReportPrinter.Invoke("", 0, StringTable.GetString(463147), 0, StringTable.GetString(650404), 0, "", 0, StringTable.GetString(863924), 0, _header)
-                Call ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(851827), 0, StringTable.GetString(1165916), 0, "", 0, StringTable.GetString(1027440), 0, _header)
-                Call ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(817933), 0, StringTable.GetString(1165686), 0, StringTable.GetString(851871), 0, StringTable.GetString(1165929), 0, _header)
+                Call ReportPrinter.WriteRow("", 0, StringTable.GetString(463147), 0, StringTable.GetString(650404), 0, "", 0, StringTable.GetString(863924), 0, _header)
+                Call ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(851827), 0, StringTable.GetString(1165916), 0, "", 0, StringTable.GetString(1027440), 0, _header)
+                Call ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(817933), 0, StringTable.GetString(1165686), 0, StringTable.GetString(851871), 0, StringTable.GetString(1165929), 0, _header)
                 Call ReportPrinter.ApplyFormatting(_header, 0, 0)
             End If
             _lineCount = _lineCount + 1

@@ -116,7 +116,7 @@ Partial Friend NotInheritable Class ReportBuilder11
             ReportPrinter.WriteSectionTitle(StringTable.GetString(1165183), 0, _header)
             ReportPrinter.ApplyTabStops(RulerStyle, _header)
             ReportPrinter.WriteCells(StringTable.GetString(841897), 0, StringTable.GetString(841908), 0, StringTable.GetString(1165246), 0, _header)
-            ReportPrinter.Invoke(StringTable.GetString(808514), 0, StringTable.GetString(1165410), 0, StringTable.GetString(1165433), 0, StringTable.GetString(1165442), 0, StringTable.GetString(1165451), 0, StringTable.GetString(1165460), 0, _header)
+            ReportPrinter.WriteRow(StringTable.GetString(808514), 0, StringTable.GetString(1165410), 0, StringTable.GetString(1165433), 0, StringTable.GetString(1165442), 0, StringTable.GetString(1165451), 0, StringTable.GetString(1165460), 0, _header)
             ReportPrinter.ApplyFormatting(_header, 0, 0)
          End If
          _lineCount += 1
@@ -127,7 +127,7 @@ Partial Friend NotInheritable Class ReportBuilder11
          _rowValues(4) = ValueFormatter.FormatValue(_regressionResult.Rob.R50(_rowIndex), _regressionResult.Fmt(14))
          _rowValues(5) = ValueFormatter.FormatValue(_regressionResult.Rob.R75(_rowIndex), _regressionResult.Fmt(14))
          _rowValues(6) = ValueFormatter.FormatValue(_regressionResult.Rob.R100(_rowIndex), _regressionResult.Fmt(14))
-         ReportPrinter.Invoke(_rowValues(1), _zeroIndex, _rowValues(2), _zeroIndex, _rowValues(3), _zeroIndex, _rowValues(4), _zeroIndex, _rowValues(5), _zeroIndex, _rowValues(6), _zeroIndex, _header)
+         ReportPrinter.WriteRow(_rowValues(1), _zeroIndex, _rowValues(2), _zeroIndex, _rowValues(3), _zeroIndex, _rowValues(4), _zeroIndex, _rowValues(5), _zeroIndex, _rowValues(6), _zeroIndex, _header)
          If ReportSettings.PageLayout.CurrentPage = ReportSettings.PageLayout.PageLimit Or _rowIndex = _regressionResult.Rob.iter Then
             ' Resetting the count makes the next row reprint the title and headings.
             _lineCount = 0

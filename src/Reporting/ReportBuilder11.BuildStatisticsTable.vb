@@ -94,9 +94,9 @@ Partial Friend NotInheritable Class ReportBuilder11
                             ReportPrinter.SetRulerSixTabStops(n, 7L, 0.5, 1.75, 3.0, 4.25, 5.5, 6.75, 7.0, 0, 1, 1, 1, 1, 1, 1)
                             ReportPrinter.ApplyTabStops(n, _header)
                             ReportPrinter.ApplyFormatting(_header, 1, 0)
-                            ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, (_regressionResult.ConfLevelStr & StringTable.GetString(912599)), 0, (_regressionResult.ConfLevelStr & StringTable.GetString(912614)), 0, _header)
-                            ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, StringTable.GetString(906141), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, _header)
-                            ReportPrinter.Invoke(StringTable.GetString(553675),
+                            ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, (_regressionResult.ConfLevelStr & StringTable.GetString(912599)), 0, (_regressionResult.ConfLevelStr & StringTable.GetString(912614)), 0, _header)
+                            ReportPrinter.WriteRow("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, StringTable.GetString(906141), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, _header)
+                            ReportPrinter.WriteRow(StringTable.GetString(553675),
                                 0, _regressionResult.Mdl.VLab(_regressionResult.YPos), 0, _regressionResult.Mdl.VLab(_regressionResult.YPos), 0, StringTable.GetString(568862), 0, StringTable.GetString(797841), 0, StringTable.GetString(797841), 0, _header)
 
                             ReportPrinter.ApplyFormatting(_header, 0, 0)
@@ -109,7 +109,7 @@ Partial Friend NotInheritable Class ReportBuilder11
                         _rowValues(4) = ValueFormatter.FormatValue(_currentRecord.Pred.MeanLimits.SE, _regressionResult.Fmt(11))
                         _rowValues(5) = ValueFormatter.FormatValue(_currentRecord.Pred.MeanLimits.Lower, _regressionResult.Fmt(14))
                         _rowValues(6) = ValueFormatter.FormatValue(_currentRecord.Pred.MeanLimits.Upper, _regressionResult.Fmt(14))
-                        ReportPrinter.Invoke(_rowValues(1), _zeroIndex, _rowValues(2), _zeroIndex, _rowValues(3), _zeroIndex, _rowValues(4), _zeroIndex, _rowValues(5), _zeroIndex, _rowValues(6), _zeroIndex, _header)
+                        ReportPrinter.WriteRow(_rowValues(1), _zeroIndex, _rowValues(2), _zeroIndex, _rowValues(3), _zeroIndex, _rowValues(4), _zeroIndex, _rowValues(5), _zeroIndex, _rowValues(6), _zeroIndex, _header)
 
                     End If
 
@@ -127,9 +127,9 @@ Partial Friend NotInheritable Class ReportBuilder11
                             ReportPrinter.SetRulerSixTabStops(n, 7L, 0.5, 1.75, 3.0, 4.25, 5.5, 6.75, 7.0, 0, 1, 1, 1, 1, 1, 1)
                             ReportPrinter.ApplyTabStops(n, _header)
                             ReportPrinter.ApplyFormatting(_header, 1, 0)
-                            ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, (_regressionResult.ConfLevelStr & StringTable.GetString(912599)), 0, (_regressionResult.ConfLevelStr & StringTable.GetString(912614)), 0, _header)
-                            ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, StringTable.GetString(906141), 0, StringTable.GetString(906158), 0, StringTable.GetString(906158), 0, _header)
-                            ReportPrinter.Invoke(StringTable.GetString(553675),
+                            ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, (_regressionResult.ConfLevelStr & StringTable.GetString(912599)), 0, (_regressionResult.ConfLevelStr & StringTable.GetString(912614)), 0, _header)
+                            ReportPrinter.WriteRow("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, StringTable.GetString(906141), 0, StringTable.GetString(906158), 0, StringTable.GetString(906158), 0, _header)
+                            ReportPrinter.WriteRow(StringTable.GetString(553675),
                                 0, _regressionResult.Mdl.VLab(_regressionResult.YPos), 0, _regressionResult.Mdl.VLab(_regressionResult.YPos), 0, StringTable.GetString(568862), 0, StringTable.GetString(863793), 0, StringTable.GetString(863793), 0, _header)
 
                             ReportPrinter.ApplyFormatting(_header, 0, 0)
@@ -141,7 +141,7 @@ Partial Friend NotInheritable Class ReportBuilder11
                         _rowValues(4) = ValueFormatter.FormatValue(_currentRecord.Pred.PredLimits.SE, _regressionResult.Fmt(11))
                         _rowValues(5) = ValueFormatter.FormatValue(_currentRecord.Pred.PredLimits.Lower, _regressionResult.Fmt(14))
                         _rowValues(6) = ValueFormatter.FormatValue(_currentRecord.Pred.PredLimits.Upper, _regressionResult.Fmt(14))
-                        ReportPrinter.Invoke(_rowValues(1), _zeroIndex, _rowValues(2), _zeroIndex, _rowValues(3), _zeroIndex, _rowValues(4), _zeroIndex, _rowValues(5), _zeroIndex, _rowValues(6), _zeroIndex, _header)
+                        ReportPrinter.WriteRow(_rowValues(1), _zeroIndex, _rowValues(2), _zeroIndex, _rowValues(3), _zeroIndex, _rowValues(4), _zeroIndex, _rowValues(5), _zeroIndex, _rowValues(6), _zeroIndex, _header)
 
                     End If
 
@@ -158,9 +158,9 @@ Partial Friend NotInheritable Class ReportBuilder11
                             ReportPrinter.SetRulerSixTabStops(n, 7L, 0.5, 1.75, 3.0, 4.25, 5.5, 6.75, 7.0, 0, 1, 1, 1, 1, 1, 1)
                             ReportPrinter.ApplyTabStops(n, _header)
                             ReportPrinter.ApplyFormatting(_header, 1, 0)
-                            ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, StringTable.GetString(100909), 0, StringTable.GetString(841802), 0, _header)
-                            ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, "", 0, StringTable.GetString(804509), 0, StringTable.GetString(906181), 0, _header)
-                            ReportPrinter.Invoke(StringTable.GetString(553675),
+                            ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, StringTable.GetString(100909), 0, StringTable.GetString(841802), 0, _header)
+                            ReportPrinter.WriteRow("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, "", 0, StringTable.GetString(804509), 0, StringTable.GetString(906181), 0, _header)
+                            ReportPrinter.WriteRow(StringTable.GetString(553675),
                                 0, _regressionResult.Mdl.VLab(_regressionResult.YPos), 0, _regressionResult.Mdl.VLab(_regressionResult.YPos), 0, StringTable.GetString(57007), 0, StringTable.GetString(340974), 0, StringTable.GetString(906196), 0, _header)
 
                             ReportPrinter.ApplyFormatting(_header, 0, 0)
@@ -184,7 +184,7 @@ Partial Friend NotInheritable Class ReportBuilder11
                             _rowValues(5) = Math.Abs(_currentRecord.Pred.Residual / _currentRecord.XValue) * 100.0
                             _rowValues(5) = ValueFormatter.FormatValue(_rowValues(5), _regressionResult.Fmt(7))
                         End If
-                        ReportPrinter.Invoke(_rowValues(1), _zeroIndex, _rowValues(2), _zeroIndex, _rowValues(3), _zeroIndex, _rowValues(4), _zeroIndex, _rowValues(5), _zeroIndex, _rowValues(6), _zeroIndex, _header)
+                        ReportPrinter.WriteRow(_rowValues(1), _zeroIndex, _rowValues(2), _zeroIndex, _rowValues(3), _zeroIndex, _rowValues(4), _zeroIndex, _rowValues(5), _zeroIndex, _rowValues(6), _zeroIndex, _header)
 
                     End If
 
@@ -203,7 +203,7 @@ Partial Friend NotInheritable Class ReportBuilder11
                             ReportPrinter.WriteSectionTitle(StringTable.GetString(643262), 0, _header)
                             ReportPrinter.WriteBlankLine(_header)
                             ' This frame uses seven columns with narrower tab stops and WriteRow,
-                            ' while frames 1 to 3 use six columns through Invoke.
+                            ' while frames 1 to 3 use six columns through WriteRow.
                             ReportPrinter.SetRulerSixTabStops(n, 7L, 0.5, 1.75, 2.75, 3.75, 4.75, 5.75, 6.75, 0, 1, 1, 1, 1, 1, 1)
                             ReportPrinter.ApplyTabStops(n, _header)
                             ReportPrinter.ApplyFormatting(_header, 1, 0)

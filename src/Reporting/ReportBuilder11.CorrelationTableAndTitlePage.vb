@@ -117,7 +117,7 @@ Namespace Reporting
             ReportPrinter.WriteBlankLine(_header)
             ReportPrinter.ApplyTabStops(ruler, _header)
             ReportPrinter.WriteCells(StringTable.GetString(929116), 0, StringTable.GetString(929187), 0, StringTable.GetString(929212), 0, StringTable.GetString(929305), 0, _header)
-            ReportPrinter.Invoke(StringTable.GetString(796405), 0, StringTable.GetString(811864), 0, StringTable.GetString(929338), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _header)
+            ReportPrinter.WriteRow(StringTable.GetString(796405), 0, StringTable.GetString(811864), 0, StringTable.GetString(929338), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _header)
             ' Formatting switched on before the title is switched off here so later output is not
             ' affected.
             ReportPrinter.ApplyFormatting(_header, 0, 0)

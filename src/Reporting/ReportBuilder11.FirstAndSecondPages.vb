@@ -45,7 +45,7 @@ Partial Friend NotInheritable Class ReportBuilder11
     ' The mean row appears only when the model has an intercept. Its degrees of freedom, 1 -
     ' NoInt, are then always 1.
     If _regressionResult.Mdl.NoInt = 0 Then
-      ReportPrinter.Invoke(StringTable.GetString(387269), 0, 1 - _regressionResult.Mdl.NoInt, _zeroIndex, "", 0, ValueFormatter.FormatValue(_regressionResult.SSMean, _regressionResult.Fmt(6)), _zeroIndex, ValueFormatter.FormatValue(_regressionResult.SSMean, _regressionResult.Fmt(6)), _zeroIndex, _header)
+      ReportPrinter.WriteRow(StringTable.GetString(387269), 0, 1 - _regressionResult.Mdl.NoInt, _zeroIndex, "", 0, ValueFormatter.FormatValue(_regressionResult.SSMean, _regressionResult.Fmt(6)), _zeroIndex, ValueFormatter.FormatValue(_regressionResult.SSMean, _regressionResult.Fmt(6)), _zeroIndex, _header)
     End If
     ' -1.7E+308 marks a missing value. It is compared against FRatio below, and it is what the
     ' power column prints when power cannot be computed.
@@ -73,7 +73,7 @@ Partial Friend NotInheritable Class ReportBuilder11
     Else
       _rowValues(3) = ""
     End If
-    ReportPrinter.Invoke(StringTable.GetString(340974), 0, _regressionResult.DFe, _zeroIndex, _rowValues(3), _zeroIndex, ValueFormatter.FormatValue(_regressionResult.SSError, _regressionResult.Fmt(6)), _zeroIndex, ValueFormatter.FormatValue(_regressionResult.MSError, _regressionResult.Fmt(6)), _zeroIndex, _header)
+    ReportPrinter.WriteRow(StringTable.GetString(340974), 0, _regressionResult.DFe, _zeroIndex, _rowValues(3), _zeroIndex, ValueFormatter.FormatValue(_regressionResult.SSError, _regressionResult.Fmt(6)), _zeroIndex, ValueFormatter.FormatValue(_regressionResult.MSError, _regressionResult.Fmt(6)), _zeroIndex, _header)
     If _regressionResult.Mdl.NoInt = 0 Then
       _rowValues(3) = StringTable.GetString(851282)
     Else
@@ -81,7 +81,7 @@ Partial Friend NotInheritable Class ReportBuilder11
     End If
     ' Total degrees of freedom are N - 1 with an intercept and N without one. For example, N = 20
     ' gives 19 or 20. The row label switches with the same flag.
-    ReportPrinter.Invoke(_rowValues(3), 0, _regressionResult.N + _regressionResult.Mdl.NoInt - 1, _zeroIndex, ValueFormatter.FormatValue(1, _regressionResult.Fmt(2)), _zeroIndex, ValueFormatter.FormatValue(_regressionResult.SSTotal, _regressionResult.Fmt(6)), _zeroIndex, ValueFormatter.FormatValue(_regressionResult.MSTotal, _regressionResult.Fmt(6)), _zeroIndex, _header)
+    ReportPrinter.WriteRow(_rowValues(3), 0, _regressionResult.N + _regressionResult.Mdl.NoInt - 1, _zeroIndex, ValueFormatter.FormatValue(1, _regressionResult.Fmt(2)), _zeroIndex, ValueFormatter.FormatValue(_regressionResult.SSTotal, _regressionResult.Fmt(6)), _zeroIndex, ValueFormatter.FormatValue(_regressionResult.MSTotal, _regressionResult.Fmt(6)), _zeroIndex, _header)
     ReportPrinter.WriteSectionBreaks(_header)
 
   End Sub

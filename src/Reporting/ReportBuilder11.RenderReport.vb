@@ -35,7 +35,7 @@ Namespace Reporting
 
 			'Intercept (mean) row
 			If (_regressionResult.Mdl.NoInt = 0) Then
-				ReportPrinter.Invoke(StringTable.GetString(387269), 0, 1 - _regressionResult.Mdl.NoInt, _zeroIndex, "", 0, ValueFormatter.FormatValue(_regressionResult.SSMean, _regressionResult.Fmt(6)), _zeroIndex, ValueFormatter.FormatValue(_regressionResult.SSMean, _regressionResult.Fmt(6)), _zeroIndex, _header)
+				ReportPrinter.WriteRow(StringTable.GetString(387269), 0, 1 - _regressionResult.Mdl.NoInt, _zeroIndex, "", 0, ValueFormatter.FormatValue(_regressionResult.SSMean, _regressionResult.Fmt(6)), _zeroIndex, ValueFormatter.FormatValue(_regressionResult.SSMean, _regressionResult.Fmt(6)), _zeroIndex, _header)
 			End If
 
 			'Model row
@@ -142,7 +142,7 @@ Namespace Reporting
 			Else
 				_rowValues(3) = ""
 			End If
-			ReportPrinter.Invoke(StringTable.GetString(340974), 0, _regressionResult.DFe, _zeroIndex, _rowValues(3), _zeroIndex, ValueFormatter.FormatValue(_regressionResult.SSError, _regressionResult.Fmt(6)), _zeroIndex, ValueFormatter.FormatValue(_regressionResult.MSError, _regressionResult.Fmt(6)), _zeroIndex, _header)
+			ReportPrinter.WriteRow(StringTable.GetString(340974), 0, _regressionResult.DFe, _zeroIndex, _rowValues(3), _zeroIndex, ValueFormatter.FormatValue(_regressionResult.SSError, _regressionResult.Fmt(6)), _zeroIndex, ValueFormatter.FormatValue(_regressionResult.MSError, _regressionResult.Fmt(6)), _zeroIndex, _header)
 
 			'Total row
 			If (_regressionResult.Mdl.NoInt = 0) Then
@@ -151,7 +151,7 @@ Namespace Reporting
 				_rowValues(3) = StringTable.GetString(553682)
 			End If
 			' Total df is N - 1 with an intercept and N without one, so N = 20 gives 19 or 20.
-			ReportPrinter.Invoke(_rowValues(3), 0, _regressionResult.N + _regressionResult.Mdl.NoInt - 1, _zeroIndex, "", _zeroIndex, ValueFormatter.FormatValue(_regressionResult.SSTotal, _regressionResult.Fmt(6)), _zeroIndex, ValueFormatter.FormatValue(_regressionResult.MSTotal, _regressionResult.Fmt(6)), _zeroIndex, _header)
+			ReportPrinter.WriteRow(_rowValues(3), 0, _regressionResult.N + _regressionResult.Mdl.NoInt - 1, _zeroIndex, "", _zeroIndex, ValueFormatter.FormatValue(_regressionResult.SSTotal, _regressionResult.Fmt(6)), _zeroIndex, ValueFormatter.FormatValue(_regressionResult.MSTotal, _regressionResult.Fmt(6)), _zeroIndex, _header)
 			ReportPrinter.WriteSectionBreaks(_header)
 		End Sub
 

@@ -54,11 +54,11 @@ Namespace Reporting
                     ' The column ruler must be applied after the title's tab stops and before the
                     ' heading rows, or the headings lose their alignment.
                     ReportPrinter.ApplyTabStops(ruler, _header)
-                    ReportPrinter.Invoke(StringTable.GetString(1163450), 0, StringTable.GetString(340985), 0, StringTable.GetString(1163477), 0, StringTable.GetString(50054), 0, "", 0, "", 0, _header)
-                    ReportPrinter.Invoke(StringTable.GetString(1163450), 0, StringTable.GetString(1163500), 0, StringTable.GetString(1163523), 0, StringTable.GetString(1163550), 0, StringTable.GetString(650404), 0, StringTable.GetString(1163573), 0, _header)
-                    ReportPrinter.Invoke(StringTable.GetString(1163450), 0, StringTable.GetString(1163594), 0, StringTable.GetString(863256), 0, StringTable.GetString(1163617), 0, StringTable.GetString(1163638), 0, StringTable.GetString(1163659), 0, _header)
-                    ReportPrinter.Invoke(StringTable.GetString(1163682), 0, StringTable.GetString(1163709), 0, StringTable.GetString(1163730), 0, StringTable.GetString(1163749), 0, StringTable.GetString(1163762), 0, StringTable.GetString(1163777), 0, _header)
-                    ReportPrinter.Invoke(StringTable.GetString(1163792), 0, StringTable.GetString(1163819), 0, StringTable.GetString(1163842), 0, StringTable.GetString(830514), 0, StringTable.GetString(831695), 0, StringTable.GetString(1163853), 0, _header)
+                    ReportPrinter.WriteRow(StringTable.GetString(1163450), 0, StringTable.GetString(340985), 0, StringTable.GetString(1163477), 0, StringTable.GetString(50054), 0, "", 0, "", 0, _header)
+                    ReportPrinter.WriteRow(StringTable.GetString(1163450), 0, StringTable.GetString(1163500), 0, StringTable.GetString(1163523), 0, StringTable.GetString(1163550), 0, StringTable.GetString(650404), 0, StringTable.GetString(1163573), 0, _header)
+                    ReportPrinter.WriteRow(StringTable.GetString(1163450), 0, StringTable.GetString(1163594), 0, StringTable.GetString(863256), 0, StringTable.GetString(1163617), 0, StringTable.GetString(1163638), 0, StringTable.GetString(1163659), 0, _header)
+                    ReportPrinter.WriteRow(StringTable.GetString(1163682), 0, StringTable.GetString(1163709), 0, StringTable.GetString(1163730), 0, StringTable.GetString(1163749), 0, StringTable.GetString(1163762), 0, StringTable.GetString(1163777), 0, _header)
+                    ReportPrinter.WriteRow(StringTable.GetString(1163792), 0, StringTable.GetString(1163819), 0, StringTable.GetString(1163842), 0, StringTable.GetString(830514), 0, StringTable.GetString(831695), 0, StringTable.GetString(1163853), 0, _header)
                     ' Pairs with ApplyFormatting(_header, 1, 1) above, so data rows are written
                     ' with the 0, 0 setting.
                     ReportPrinter.ApplyFormatting(_header, 0, 0)
@@ -138,9 +138,9 @@ Namespace Reporting
                     ReportPrinter.WriteSectionTitle(StringTable.GetString(865367), 0, _header)
                     ReportPrinter.WriteBlankLine(_header)
                     ReportPrinter.ApplyTabStops(ruler, _header)
-                    ReportPrinter.Invoke("", 0, StringTable.GetString(821234), 0, StringTable.GetString(821283), 0, StringTable.GetString(329283), 0, "", 0, "", 0, _header)
-                    ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(799926), 0, StringTable.GetString(799926), 0, StringTable.GetString(799926), 0, StringTable.GetString(733815), 0, StringTable.GetString(803284), 0, _header)
-                    ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(799939), 0, StringTable.GetString(799939), 0, StringTable.GetString(799939), 0, StringTable.GetString(201047), 0, StringTable.GetString(201047), 0, _header)
+                    ReportPrinter.WriteRow("", 0, StringTable.GetString(821234), 0, StringTable.GetString(821283), 0, StringTable.GetString(329283), 0, "", 0, "", 0, _header)
+                    ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(799926), 0, StringTable.GetString(799926), 0, StringTable.GetString(799926), 0, StringTable.GetString(733815), 0, StringTable.GetString(803284), 0, _header)
+                    ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(799939), 0, StringTable.GetString(799939), 0, StringTable.GetString(799939), 0, StringTable.GetString(201047), 0, StringTable.GetString(201047), 0, _header)
                     ReportPrinter.ApplyFormatting(_header, 0, 0)
                 End If
                 _lineCount = _lineCount + 1

@@ -33,9 +33,9 @@ Namespace Reporting
             ReportPrinter.ApplyTabStops(firstRuler, _header)
 
             '       Print headings.
-            ReportPrinter.Invoke("", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0,
+            ReportPrinter.WriteRow("", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0,
                                  "", 0, StringTable.GetString(953777), 0, _header)
-            ReportPrinter.Invoke(StringTable.GetString(823072), 0, StringTable.GetString(201047), 0,
+            ReportPrinter.WriteRow(StringTable.GetString(823072), 0, StringTable.GetString(201047), 0,
                                  StringTable.GetString(823072), 0, StringTable.GetString(201047), 0,
                                  StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, _header)
             ReportPrinter.ApplyFormatting(_header, 0, 0)
@@ -43,7 +43,7 @@ Namespace Reporting
             ' Three lag columns side by side: row r prints lags r, r+8 and r+16, so lags 1 to 24
             ' of SerialCorr are read. _rowIndex is a field and is left at 9 afterwards.
             For _rowIndex = 1 To 8
-                ReportPrinter.Invoke(_rowIndex, _zeroIndex,
+                ReportPrinter.WriteRow(_rowIndex, _zeroIndex,
                         ValueFormatter.FormatValue(_regressionResult.Mat.SerialCorr(_rowIndex), _regressionResult.Fmt(2)), _zeroIndex,
                         _rowIndex + 8, _zeroIndex,
                         ValueFormatter.FormatValue(_regressionResult.Mat.SerialCorr(_rowIndex + 8), _regressionResult.Fmt(2)), _zeroIndex,

@@ -67,11 +67,11 @@ Namespace Reporting
                         _rawWeights(3) = StringTable.GetString(840363)
                         _rawWeights(4) = StringTable.GetString(823061)
                     End If
-                    Call ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(844446), 0, _rawWeights(1), 0, _rawWeights(2), 0, _report)
+                    Call ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(844446), 0, _rawWeights(1), 0, _rawWeights(2), 0, _report)
                     ' The same value goes into both group columns. This row and the next repeat
                     ' one caption across the pair.
-                    Call ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(844446), 0, _dataSet.ReportData.VLab(_dataSet.ResponseIndex), 0, _rawWeights(3), 0, _rawWeights(3), 0, _report)
-                    Call ReportPrinter.Invoke(StringTable.GetString(553675), 0, _dataSet.ReportData.VLab(_dataSet.ResponseIndex), 0, _dataSet.ReportData.VLab(_dataSet.ResponseIndex), 0, StringTable.GetString(351974), 0, _rawWeights(4), 0, _rawWeights(4), 0, _report)
+                    Call ReportPrinter.WriteRow("", 0, StringTable.GetString(804620), 0, StringTable.GetString(844446), 0, _dataSet.ReportData.VLab(_dataSet.ResponseIndex), 0, _rawWeights(3), 0, _rawWeights(3), 0, _report)
+                    Call ReportPrinter.WriteRow(StringTable.GetString(553675), 0, _dataSet.ReportData.VLab(_dataSet.ResponseIndex), 0, _dataSet.ReportData.VLab(_dataSet.ResponseIndex), 0, StringTable.GetString(351974), 0, _rawWeights(4), 0, _rawWeights(4), 0, _report)
 
                     Call ReportPrinter.ApplyFormatting(_report, 0, 0)
                 Case 4, 5, 6, 14, 15, 16

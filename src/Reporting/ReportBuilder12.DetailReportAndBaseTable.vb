@@ -86,25 +86,25 @@ Namespace Reporting
             Call ReportPrinter.ApplyFormatting(_report, 1, 1)
             Call ReportPrinter.WriteSectionTitle(StringTable.GetString(654051), 0, _report)
             Call ReportPrinter.ApplyFormatting(_report, 1, 1)
-            Call ReportPrinter.Invoke("", 0, _
+            Call ReportPrinter.WriteRow("", 0, _
                              "", 0, _
                              "", 0, _
                              StringTable.GetString(959378), 0, _
                              "", 0, _
                              "", 0, _report)
-            Call ReportPrinter.Invoke("", 0, _
+            Call ReportPrinter.WriteRow("", 0, _
                              "", 0, _
                              "", 0, _
                              StringTable.GetString(959395), 0, _
                              "", 0, _
                              "", 0, _report)
-            Call ReportPrinter.Invoke(StringTable.GetString(799489), 0, _
+            Call ReportPrinter.WriteRow(StringTable.GetString(799489), 0, _
                              "", 0, _
                              "", 0, _
                              StringTable.GetString(950567), 0, _
                              StringTable.GetString(799954), 0, _
                              "", 0, _report)
-            Call ReportPrinter.Invoke(StringTable.GetString(853160), 0, _
+            Call ReportPrinter.WriteRow(StringTable.GetString(853160), 0, _
                              StringTable.GetString(797856), 0, _
                              StringTable.GetString(950567), 0, _
                              StringTable.GetString(960394), 0, _
@@ -181,9 +181,9 @@ Namespace Reporting
                 ' the next line with an empty first cell.
                 If Len(_rowValues(1)) > _dataSet.MaxNameLen Then
                     Call ReportPrinter.WriteCells(_rowValues(1), 0, _report)
-                    Call ReportPrinter.Invoke("", 0, _rowValues(2), 0, _rowValues(3), DoubleFlag, _rowValues(4), DoubleFlag, _rowValues(5), DoubleFlag, _rowValues(6), DoubleFlag, _report)
+                    Call ReportPrinter.WriteRow("", 0, _rowValues(2), 0, _rowValues(3), DoubleFlag, _rowValues(4), DoubleFlag, _rowValues(5), DoubleFlag, _rowValues(6), DoubleFlag, _report)
                 Else
-                    Call ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), DoubleFlag, _rowValues(3), DoubleFlag, _rowValues(4), DoubleFlag, _rowValues(5), DoubleFlag, _rowValues(6), DoubleFlag, _report)
+                    Call ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), DoubleFlag, _rowValues(3), DoubleFlag, _rowValues(4), DoubleFlag, _rowValues(5), DoubleFlag, _rowValues(6), DoubleFlag, _report)
                 End If
 
                 ' The page counter is not reset for the last two rows, so no new heading is

@@ -11,9 +11,9 @@ Partial Friend NotInheritable Class ReportBuilder12
 		ReportPrinter.ApplyFormatting(_report, 1, 1)
 		ReportPrinter.WriteSectionTitle(StringTable.GetString(867673), 0, _report)
 		ReportPrinter.ApplyFormatting(_report, 1, 1)
-		ReportPrinter.Invoke("", 0, "Term", 0, "DF", 0, StringTable.GetString(1113277), 0, StringTable.GetString(959441), 0, StringTable.GetString(959441), 0, _report)
-		ReportPrinter.Invoke(StringTable.GetString(950907), 0, "", 0, StringTable.GetString(843027), 0, StringTable.GetString(1087155), 0, StringTable.GetString(953401), 0, StringTable.GetString(953401), 0, _report)
-		ReportPrinter.Invoke(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(843034), 0, StringTable.GetString(950907), 0, StringTable.GetString(1111404), 0, StringTable.GetString(1113288), 0, _report)
+		ReportPrinter.WriteRow("", 0, "Term", 0, "DF", 0, StringTable.GetString(1113277), 0, StringTable.GetString(959441), 0, StringTable.GetString(959441), 0, _report)
+		ReportPrinter.WriteRow(StringTable.GetString(950907), 0, "", 0, StringTable.GetString(843027), 0, StringTable.GetString(1087155), 0, StringTable.GetString(953401), 0, StringTable.GetString(953401), 0, _report)
+		ReportPrinter.WriteRow(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(843034), 0, StringTable.GetString(950907), 0, StringTable.GetString(1111404), 0, StringTable.GetString(1113288), 0, _report)
 		ReportPrinter.ApplyFormatting(_report, 0, 0)
 	End Sub
 
@@ -77,9 +77,9 @@ Partial Friend NotInheritable Class ReportBuilder12
 			' the next line with an empty first cell.
 			If (Len(_rowValues(1)) > _dataSet.NameWidth) Then
 				ReportPrinter.WriteCells(_rowValues(1), 0, _report)
-				ReportPrinter.Invoke("", 0, _rowValues(2), 0, _rowValues(3), DoubleFlag, _rowValues(4), DoubleFlag, _rowValues(5), DoubleFlag, _rowValues(6), DoubleFlag, _report)
+				ReportPrinter.WriteRow("", 0, _rowValues(2), 0, _rowValues(3), DoubleFlag, _rowValues(4), DoubleFlag, _rowValues(5), DoubleFlag, _rowValues(6), DoubleFlag, _report)
 			Else
-				ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), DoubleFlag, _rowValues(3), DoubleFlag, _rowValues(4), DoubleFlag, _rowValues(5), DoubleFlag, _rowValues(6), DoubleFlag, _report)
+				ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), DoubleFlag, _rowValues(3), DoubleFlag, _rowValues(4), DoubleFlag, _rowValues(5), DoubleFlag, _rowValues(6), DoubleFlag, _report)
 			End If
 			' The counter is reset only for rows before the last term, so the last term, residual
 			' and total rows never get a repeated header.

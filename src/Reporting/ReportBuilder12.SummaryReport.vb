@@ -15,8 +15,8 @@ Namespace Reporting
 
             ReportPrinter.AddSectionEntry(6, 6, _sectionCount, _sectionList)
             ReportPrinter.ApplyTabStops(_rulers(14), _report)
-            ReportPrinter.Invoke(_dataSet.ReportData.Vars(_dataSet.ResponseIndex).VarName, 0, "", 0, StringTable.GetString(1113992), 0, "", 0, StringTable.GetString(1114005), 0, StringTable.GetString(1114028), 0, _report)
-            ReportPrinter.Invoke(StringTable.GetString(236155), 0, StringTable.GetString(623777), 0, StringTable.GetString(143770), 0, StringTable.GetString(1110074), 0, StringTable.GetString(650404), 0, StringTable.GetString(1110110), 0, _report)
+            ReportPrinter.WriteRow(_dataSet.ReportData.Vars(_dataSet.ResponseIndex).VarName, 0, "", 0, StringTable.GetString(1113992), 0, "", 0, StringTable.GetString(1114005), 0, StringTable.GetString(1114028), 0, _report)
+            ReportPrinter.WriteRow(StringTable.GetString(236155), 0, StringTable.GetString(623777), 0, StringTable.GetString(143770), 0, StringTable.GetString(1110074), 0, StringTable.GetString(650404), 0, StringTable.GetString(1110110), 0, _report)
             ReportPrinter.ApplyFormatting(_report, 0, 0)
 
             ' The total lives in a field, so it must be reset here or a repeated call would keep
@@ -42,13 +42,13 @@ Namespace Reporting
                 Else
                     _accuracyText = ""
                 End If
-                ReportPrinter.Invoke(_dataSet.ReportData.Cat(0).C(_rowIndex), 0, _dataSet.Weights(_rowIndex), 0, _dataSet.Counts(_rowIndex), 0, FactorLabel, 0, _remarks, 0, _accuracyText, 0, _report)
+                ReportPrinter.WriteRow(_dataSet.ReportData.Cat(0).C(_rowIndex), 0, _dataSet.Weights(_rowIndex), 0, _dataSet.Counts(_rowIndex), 0, FactorLabel, 0, _remarks, 0, _accuracyText, 0, _report)
             Next
 
             ' Index 0 of Weights and Counts holds the overall totals, so 90 correct of a total
             ' weight of 120 gives 75.
             _accuracyText = ValueFormatter.FormatValue(100 * _classifiedTotal / _dataSet.Weights(0), _languageCode)
-            ReportPrinter.Invoke(StringTable.GetString(553682), 0, _dataSet.Weights(0), 0, _dataSet.Counts(0), 0, "", 0, "", 0, _accuracyText, 0, _report)
+            ReportPrinter.WriteRow(StringTable.GetString(553682), 0, _dataSet.Weights(0), 0, _dataSet.Counts(0), 0, "", 0, "", 0, _accuracyText, 0, _report)
             ReportPrinter.WriteSectionBreaks(_report)
         End Sub
 

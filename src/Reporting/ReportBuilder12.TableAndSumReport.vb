@@ -164,9 +164,9 @@ Partial Friend NotInheritable Class ReportBuilder12
                 ReportPrinter.WriteSectionTitle(StringTable.GetString(867281), 0, _report)
 
                 ReportPrinter.ApplyTabStops(_rulers(12), _report)
-                ReportPrinter.Invoke(StringTable.GetString(808514), 0, StringTable.GetString(808514), 0, StringTable.GetString(843027), 0, StringTable.GetString(650404), 0, StringTable.GetString(650404), 0, _report)
+                ReportPrinter.WriteRow(StringTable.GetString(808514), 0, StringTable.GetString(808514), 0, StringTable.GetString(843027), 0, StringTable.GetString(650404), 0, StringTable.GetString(650404), 0, _report)
 
-                ReportPrinter.Invoke(StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, StringTable.GetString(843034), 0, StringTable.GetString(340963), 0, StringTable.GetString(247822), 0, _report)
+                ReportPrinter.WriteRow(StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, StringTable.GetString(843034), 0, StringTable.GetString(340963), 0, StringTable.GetString(247822), 0, _report)
                 ReportPrinter.ApplyFormatting(_report, 0, 0)
 
             End If
@@ -199,7 +199,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 
                 _rowValues(4) = ValueFormatter.FormatValue(_crossoverFraction, YFormat)
                 _rowValues(5) = ValueFormatter.FormatValue(_pValue, YFormat)
-                ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), DoubleFlag, _rowValues(4), DoubleFlag, _rowValues(5), DoubleFlag, _report)
+                ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), DoubleFlag, _rowValues(4), DoubleFlag, _rowValues(5), DoubleFlag, _report)
             End If
             ' A full page or the last model resets the count, so the next printed model starts
             ' a fresh title block and headings.

@@ -117,8 +117,8 @@ Namespace Reporting
                     ReportPrinter.WriteSectionTitle(StringTable.GetString(865220), 0, _sheet)
                     ReportPrinter.ApplyTabStops(_rulers(8), _sheet)
 
-                    ReportPrinter.Invoke(StringTable.GetString(840588), 0, StringTable.GetString(843027), 0, "", 0, "", 0, "", 0, _sheet)
-                    ReportPrinter.Invoke(StringTable.GetString(951249), 0, StringTable.GetString(843034), 0, StringTable.GetString(647241), 0, StringTable.GetString(950567), 0, StringTable.GetString(1135969), 0, _sheet)
+                    ReportPrinter.WriteRow(StringTable.GetString(840588), 0, StringTable.GetString(843027), 0, "", 0, "", 0, "", 0, _sheet)
+                    ReportPrinter.WriteRow(StringTable.GetString(951249), 0, StringTable.GetString(843034), 0, StringTable.GetString(647241), 0, StringTable.GetString(950567), 0, StringTable.GetString(1135969), 0, _sheet)
 
                     ReportPrinter.ApplyFormatting(_sheet, 0, 0)
                 End If
@@ -139,7 +139,7 @@ Namespace Reporting
                 ' 3 = 26.
                 _rowValues(5) = ValueFormatter.FormatValue(UpperBound2 + ColumnIndex + ColumnIndex, FormatStrings(6))
 
-                ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), OutputFlags, _rowValues(3), OutputFlags, _rowValues(4), OutputFlags, _rowValues(5), OutputFlags, _sheet)
+                ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), OutputFlags, _rowValues(3), OutputFlags, _rowValues(4), OutputFlags, _rowValues(5), OutputFlags, _sheet)
 
                 'Check if this is the last line on the page.  If so, start a new one.
                 If _linesOnPage = ReportSettings.PageLayout.PageLimit Or ColumnIndex = Data.Window Then

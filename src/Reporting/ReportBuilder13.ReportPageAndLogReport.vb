@@ -22,7 +22,7 @@ Partial Friend NotInheritable Class ReportBuilder13
                 ReportPrinter.ApplyTabStops(_rulers(9), _sheet)
                 ReportPrinter.ApplyFormatting(_sheet, 1, 1)
                 ReportPrinter.WriteSectionTitle(StringTable.GetString(865983), 0, _sheet)
-                ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, StringTable.GetString(416322) & Data.Method & StringTable.GetString(29085), 0, StringTable.GetString(416393) & Data.Method & StringTable.GetString(29085), 0, _sheet)
+                ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, StringTable.GetString(416322) & Data.Method & StringTable.GetString(29085), 0, StringTable.GetString(416393) & Data.Method & StringTable.GetString(29085), 0, _sheet)
                 ReportPrinter.WriteRow("", 0, Data.Label2, 0, StringTable.GetString(568862), 0, StringTable.GetString(128886), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, Data.Caption, 0, _sheet)
                 ReportPrinter.WriteRow(StringTable.GetString(553675), 0, StringTable.GetString(1072033), 0, StringTable.GetString(340963), 0, StringTable.GetString(340974), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, StringTable.GetString(1072040), 0, _sheet)
                 ReportPrinter.ApplyFormatting(_sheet, 0, 0)

@@ -9,10 +9,10 @@ Partial Friend NotInheritable Class ReportBuilder13
         ReportPrinter.ApplyFormatting(_sheet, 1, 1)
         ReportPrinter.WriteSectionTitle(StringTable.GetString(866377), 0, _sheet)
         ReportPrinter.ApplyFormatting(_sheet, 1, 1)
-        ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(647241), 0, StringTable.GetString(959441), 0, StringTable.GetString(959441), 0, _sheet)
-        ReportPrinter.Invoke(StringTable.GetString(950907), 0, "", 0, StringTable.GetString(843027), 0, StringTable.GetString(959460), 0, StringTable.GetString(959395), 0, _
+        ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(647241), 0, StringTable.GetString(959441), 0, StringTable.GetString(959441), 0, _sheet)
+        ReportPrinter.WriteRow(StringTable.GetString(950907), 0, "", 0, StringTable.GetString(843027), 0, StringTable.GetString(959460), 0, StringTable.GetString(959395), 0, _
                              StringTable.GetString(1150656), 0, _sheet)
-        ReportPrinter.Invoke(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(843034), 0, StringTable.GetString(950907), 0, StringTable.GetString(647241), 0, _
+        ReportPrinter.WriteRow(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(843034), 0, StringTable.GetString(950907), 0, StringTable.GetString(647241), 0, _
                              StringTable.GetString(647241), 0, _sheet)
         ReportPrinter.ApplyFormatting(_sheet, 0, 0)
 
@@ -94,10 +94,10 @@ Partial Friend NotInheritable Class ReportBuilder13
             ' Print the statistics.
             If Len(_rowValues(1)) > Data.Levels Then
                 ReportPrinter.WriteCells(_rowValues(1), 0, _sheet)
-                ReportPrinter.Invoke("", 0, _rowValues(2), 0, _rowValues(3), OutputFlags, _rowValues(4), OutputFlags, _rowValues(5), OutputFlags, _
+                ReportPrinter.WriteRow("", 0, _rowValues(2), 0, _rowValues(3), OutputFlags, _rowValues(4), OutputFlags, _rowValues(5), OutputFlags, _
                                      _rowValues(6), OutputFlags, _sheet)
             Else
-                ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), OutputFlags, _rowValues(3), OutputFlags, _rowValues(4), OutputFlags, _rowValues(5), OutputFlags, _
+                ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), OutputFlags, _rowValues(3), OutputFlags, _rowValues(4), OutputFlags, _rowValues(5), OutputFlags, _
                                      _rowValues(6), OutputFlags, _sheet)
             End If
             ' The page count is reset only before the last term, so the last term, error and total

@@ -78,7 +78,7 @@ Namespace Reporting
 
 			' The totals line shows 2 × NumActiveXs / Kappa, so 3 active terms and a Kappa of 50
 			' print 0.12.
-			ReportPrinter.Invoke(StringTable.GetString(1183557), 0, "", 0, "", 0, "", 0, "", 0, ValueFormatter.FormatValue(2.0 * _subModel.NumActiveXs / Data.Kappa, FormatStrings(5)), 0, _sheet)
+			ReportPrinter.WriteRow(StringTable.GetString(1183557), 0, "", 0, "", 0, "", 0, "", 0, ValueFormatter.FormatValue(2.0 * _subModel.NumActiveXs / Data.Kappa, FormatStrings(5)), 0, _sheet)
 			ReportPrinter.WriteBlankLine(_sheet)
 		End Sub
 

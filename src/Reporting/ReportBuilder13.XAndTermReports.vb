@@ -16,9 +16,9 @@ Namespace Reporting
                     ReportPrinter.ApplyFormatting(_sheet, 1, 1)
                     ReportPrinter.WriteSectionTitle(StringTable.GetString(865923), 0, _sheet)
                     ReportPrinter.ApplyTabStops(_rulers(5), _sheet)
-                    ReportPrinter.Invoke("", 0, StringTable.GetString(201726), 0, StringTable.GetString(942393), 0, StringTable.GetString(416322) & Data.Method & StringTable.GetString(29085), 0, StringTable.GetString(416393) & Data.Method & StringTable.GetString(29085), 0, _sheet)
-                    ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(824648), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, _sheet)
-                    ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(949562), 0, StringTable.GetString(1183902), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, _sheet)
+                    ReportPrinter.WriteRow("", 0, StringTable.GetString(201726), 0, StringTable.GetString(942393), 0, StringTable.GetString(416322) & Data.Method & StringTable.GetString(29085), 0, StringTable.GetString(416393) & Data.Method & StringTable.GetString(29085), 0, _sheet)
+                    ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(824648), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, _sheet)
+                    ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(949562), 0, StringTable.GetString(1183902), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, _sheet)
                     ReportPrinter.ApplyFormatting(_sheet, 0, 0)
                 End If
 
@@ -81,9 +81,9 @@ Namespace Reporting
                 ' row with an empty label cell.
                 If Len(_rowValues(1)) > Data.Levels Then
                     ReportPrinter.WriteCells(_rowValues(1), 0, _sheet)
-                    ReportPrinter.Invoke("", 0, _rowValues(2), OutputFlags, _rowValues(3), OutputFlags, _rowValues(4), OutputFlags, _rowValues(5), OutputFlags, _sheet)
+                    ReportPrinter.WriteRow("", 0, _rowValues(2), OutputFlags, _rowValues(3), OutputFlags, _rowValues(4), OutputFlags, _rowValues(5), OutputFlags, _sheet)
                 Else
-                    ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), OutputFlags, _rowValues(3), OutputFlags, _rowValues(4), OutputFlags, _rowValues(5), OutputFlags, _sheet)
+                    ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), OutputFlags, _rowValues(3), OutputFlags, _rowValues(4), OutputFlags, _rowValues(5), OutputFlags, _sheet)
                 End If
 
                 ' A full page and the last predictor both reset the counter, so a title block
@@ -105,11 +105,11 @@ Namespace Reporting
             ReportPrinter.WriteSectionTitle(StringTable.GetString(866320), 0, _sheet)
             ReportPrinter.ApplyFormatting(_sheet, 1, 1)
 
-            ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(959378), 0, "", 0, "", 0, _sheet)
-            ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(959395), 0, "", 0, "", 0, _sheet)
-            ReportPrinter.Invoke(StringTable.GetString(799489), 0, "", 0, "", 0, StringTable.GetString(950567), 0, StringTable.GetString(799954), 0, "", 0, _sheet)
+            ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(959378), 0, "", 0, "", 0, _sheet)
+            ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(959395), 0, "", 0, "", 0, _sheet)
+            ReportPrinter.WriteRow(StringTable.GetString(799489), 0, "", 0, "", 0, StringTable.GetString(950567), 0, StringTable.GetString(799954), 0, "", 0, _sheet)
 
-            ReportPrinter.Invoke(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(950567), 0, StringTable.GetString(959416), 0, StringTable.GetString(799963), 0, "", 0, _sheet)
+            ReportPrinter.WriteRow(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(950567), 0, StringTable.GetString(959416), 0, StringTable.GetString(799963), 0, "", 0, _sheet)
 
 
             ReportPrinter.ApplyFormatting(_sheet, 0, 0)
@@ -168,9 +168,9 @@ Namespace Reporting
 
                 If Len(_rowValues(1)) > Data.Levels Then
                     ReportPrinter.WriteCells(_rowValues(1), 0, _sheet)
-                    ReportPrinter.Invoke("", 0, _rowValues(2), 0, _rowValues(3), OutputFlags, _rowValues(4), OutputFlags, _rowValues(5), OutputFlags, _rowValues(6), OutputFlags, _sheet)
+                    ReportPrinter.WriteRow("", 0, _rowValues(2), 0, _rowValues(3), OutputFlags, _rowValues(4), OutputFlags, _rowValues(5), OutputFlags, _rowValues(6), OutputFlags, _sheet)
                 Else
-                    ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), OutputFlags, _rowValues(3), OutputFlags, _rowValues(4), OutputFlags, _rowValues(5), OutputFlags, _rowValues(6), OutputFlags, _sheet)
+                    ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), OutputFlags, _rowValues(3), OutputFlags, _rowValues(4), OutputFlags, _rowValues(5), OutputFlags, _rowValues(6), OutputFlags, _sheet)
                 End If
 
                 ' The counter is reset only before the last term, so the final rows never trigger

@@ -31,10 +31,10 @@ Namespace Reporting
                     ReportPrinter.ApplyTabStops(ruler, _document)
                     ReportPrinter.ApplyFormatting(_document, 1, 0)
                     ReportPrinter.WriteBlankLine(_document)
-                    ReportPrinter.Invoke("", 0, StringTable.GetString(201726), 0, StringTable.GetString(128886), 0, StringTable.GetString(416322) & _model.ConfLevelStr & StringTable.GetString(29085), 0, StringTable.GetString(416393) & _model.ConfLevelStr & StringTable.GetString(29085), 0, "", 0, _document)
+                    ReportPrinter.WriteRow("", 0, StringTable.GetString(201726), 0, StringTable.GetString(128886), 0, StringTable.GetString(416322) & _model.ConfLevelStr & StringTable.GetString(29085), 0, StringTable.GetString(416393) & _model.ConfLevelStr & StringTable.GetString(29085), 0, "", 0, _document)
                     ReportPrinter.ApplyFormatting(_document, 1, 1)
-                    ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(340974), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, "", 0, _document)
-                    ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(899406), 0, StringTable.GetString(899415), 0, StringTable.GetString(899615), 0, StringTable.GetString(899615), 0, "", 0, _document)
+                    ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(340974), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, "", 0, _document)
+                    ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(899406), 0, StringTable.GetString(899415), 0, StringTable.GetString(899615), 0, StringTable.GetString(899615), 0, "", 0, _document)
                     ReportPrinter.ApplyFormatting(_document, 0, 0)
                 End If
                 _linesOnPage += 1
@@ -92,10 +92,10 @@ Namespace Reporting
                     ReportPrinter.ApplyFormatting(_document, 1, 1)
                     ReportPrinter.WriteSectionTitle(StringTable.GetString(865430), 0, _document)
                     ReportPrinter.ApplyTabStops(ruler, _document)
-                    ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, "", 0, StringTable.GetString(1113277), 0, _document)
-                    ReportPrinter.Invoke("", 0, StringTable.GetString(650404), 0, StringTable.GetString(838557), 0, StringTable.GetString(862744), 0, StringTable.GetString(899426), 0, StringTable.GetString(1165619), 0, _document)
-                    ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(1165642), 0, StringTable.GetString(1165642), 0, StringTable.GetString(1165642), 0, StringTable.GetString(799954), 0, StringTable.GetString(1165661), 0, _document)
-                    ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(853160), 0, StringTable.GetString(853160), 0, StringTable.GetString(853160), 0, StringTable.GetString(799963), 0, StringTable.GetString(1165686), 0, _document)
+                    ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, "", 0, StringTable.GetString(1113277), 0, _document)
+                    ReportPrinter.WriteRow("", 0, StringTable.GetString(650404), 0, StringTable.GetString(838557), 0, StringTable.GetString(862744), 0, StringTable.GetString(899426), 0, StringTable.GetString(1165619), 0, _document)
+                    ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(1165642), 0, StringTable.GetString(1165642), 0, StringTable.GetString(1165642), 0, StringTable.GetString(799954), 0, StringTable.GetString(1165661), 0, _document)
+                    ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(853160), 0, StringTable.GetString(853160), 0, StringTable.GetString(853160), 0, StringTable.GetString(799963), 0, StringTable.GetString(1165686), 0, _document)
                     ReportPrinter.ApplyFormatting(_document, 0, 0)
                 End If
                 _linesOnPage += 1

@@ -48,7 +48,7 @@ Partial Friend NotInheritable Class ReportBuilder14
         If ReportState.Mdl.NoInt = 0 Then
             ' Only reached when NoInt = 0, so the df is always 1 and SSMean serves as both the sum
             ' of squares and the mean square.
-            Call ReportPrinter.Invoke(StringTable.GetString(387269), 0, 1 - ReportState.Mdl.NoInt, DoubleSpaced, "", 0,
+            Call ReportPrinter.WriteRow(StringTable.GetString(387269), 0, 1 - ReportState.Mdl.NoInt, DoubleSpaced, "", 0,
                                       ValueFormatter.FormatValue(ReportState.SSMean, ReportState.Fmt(6)), DoubleSpaced,
                                       ValueFormatter.FormatValue(ReportState.SSMean, ReportState.Fmt(6)), DoubleSpaced, _document)
         End If
@@ -166,7 +166,7 @@ Partial Friend NotInheritable Class ReportBuilder14
         Else
             _rowValues(3) = ""
         End If
-        Call ReportPrinter.Invoke(StringTable.GetString(340974), 0, ReportState.DFe, DoubleSpaced, _rowValues(3), DoubleSpaced,
+        Call ReportPrinter.WriteRow(StringTable.GetString(340974), 0, ReportState.DFe, DoubleSpaced, _rowValues(3), DoubleSpaced,
                                   ValueFormatter.FormatValue(ReportState.SSError, ReportState.Fmt(6)), DoubleSpaced,
                                   ValueFormatter.FormatValue(ReportState.MSError, ReportState.Fmt(6)), DoubleSpaced, _document)
         If ReportState.Mdl.NoInt = 0 Then
@@ -176,7 +176,7 @@ Partial Friend NotInheritable Class ReportBuilder14
         End If
         ' Total df is N - 1 with an intercept and N without one; for example, N = 20 gives 19 or
         ' 20.
-        Call ReportPrinter.Invoke(_rowValues(3), 0, ReportState.N + ReportState.Mdl.NoInt - 1, DoubleSpaced, "", DoubleSpaced,
+        Call ReportPrinter.WriteRow(_rowValues(3), 0, ReportState.N + ReportState.Mdl.NoInt - 1, DoubleSpaced, "", DoubleSpaced,
                                   ValueFormatter.FormatValue(ReportState.SSTotal, ReportState.Fmt(6)), DoubleSpaced,
                                   ValueFormatter.FormatValue(ReportState.MSTotal, ReportState.Fmt(6)), DoubleSpaced, _document)
         Call ReportPrinter.WriteSectionBreaks(_document)

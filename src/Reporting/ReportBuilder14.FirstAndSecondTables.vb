@@ -189,7 +189,7 @@ Namespace Reporting
                                    StringTable.GetString(841908), 0, _
                                    StringTable.GetString(1165246), 0, _document)
 
-                    Call ReportPrinter.Invoke(StringTable.GetString(808514), 0, _
+                    Call ReportPrinter.WriteRow(StringTable.GetString(808514), 0, _
                                    StringTable.GetString(1165410), 0, _
                                    StringTable.GetString(1165433), 0, _
                                    StringTable.GetString(1165442), 0, _
@@ -212,7 +212,7 @@ Namespace Reporting
                 _rowValues(5) = ValueFormatter.FormatValue(_model.Rob.R75(_rowIndex), _model.Fmt(14))
                 _rowValues(6) = ValueFormatter.FormatValue(_model.Rob.R100(_rowIndex), _model.Fmt(14))
 
-                Call ReportPrinter.Invoke(_rowValues(1), DoubleSpaced, _
+                Call ReportPrinter.WriteRow(_rowValues(1), DoubleSpaced, _
                                 _rowValues(2), DoubleSpaced, _
                                 _rowValues(3), DoubleSpaced, _
                                 _rowValues(4), DoubleSpaced, _

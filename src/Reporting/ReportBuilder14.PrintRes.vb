@@ -39,7 +39,7 @@ Partial Friend NotInheritable Class ReportBuilder14
             ' The mean row is written only when the model has an intercept, so its
             ' degrees-of-freedom column is always 1 here.
             If _model.Mdl.NoInt = 0 Then
-                ReportPrinter.Invoke(StringTable.GetString(387269), 0, 1 - _model.Mdl.NoInt, DoubleSpaced, "", 0, ValueFormatter.FormatValue(_model.SSMean, _model.Fmt(6)), DoubleSpaced, ValueFormatter.FormatValue(_model.SSMean, _model.Fmt(6)), DoubleSpaced, _document)
+                ReportPrinter.WriteRow(StringTable.GetString(387269), 0, 1 - _model.Mdl.NoInt, DoubleSpaced, "", 0, ValueFormatter.FormatValue(_model.SSMean, _model.Fmt(6)), DoubleSpaced, ValueFormatter.FormatValue(_model.SSMean, _model.Fmt(6)), DoubleSpaced, _document)
             End If
             ' -1.7E+308 marks "no value". It stays in place when FRatio carries that mark or when
             ' DFe is not positive, and is then passed to FormatValue unchanged.
@@ -76,7 +76,7 @@ Partial Friend NotInheritable Class ReportBuilder14
                 _rowValues(3) = ""
             End If
 
-            ReportPrinter.Invoke(StringTable.GetString(340974), 0, _model.DFe, DoubleSpaced, _rowValues(3), DoubleSpaced, ValueFormatter.FormatValue(_model.SSError, _model.Fmt(6)), DoubleSpaced, ValueFormatter.FormatValue(_model.MSError, _model.Fmt(6)), DoubleSpaced, _document)
+            ReportPrinter.WriteRow(StringTable.GetString(340974), 0, _model.DFe, DoubleSpaced, _rowValues(3), DoubleSpaced, ValueFormatter.FormatValue(_model.SSError, _model.Fmt(6)), DoubleSpaced, ValueFormatter.FormatValue(_model.MSError, _model.Fmt(6)), DoubleSpaced, _document)
 
             If _model.Mdl.NoInt = 0 Then
                 _rowValues(3) = StringTable.GetString(851282)
@@ -86,7 +86,7 @@ Partial Friend NotInheritable Class ReportBuilder14
 
             ' Total degrees of freedom are N - 1 with an intercept (NoInt = 0) and N without one.
             ' For example, N = 20 gives 19 or 20.
-            ReportPrinter.Invoke(_rowValues(3), 0, _model.N + _model.Mdl.NoInt - 1, DoubleSpaced, "", DoubleSpaced, ValueFormatter.FormatValue(_model.SSTotal, _model.Fmt(6)), DoubleSpaced, ValueFormatter.FormatValue(_model.MSTotal, _model.Fmt(6)), DoubleSpaced, _document)
+            ReportPrinter.WriteRow(_rowValues(3), 0, _model.N + _model.Mdl.NoInt - 1, DoubleSpaced, "", DoubleSpaced, ValueFormatter.FormatValue(_model.SSTotal, _model.Fmt(6)), DoubleSpaced, ValueFormatter.FormatValue(_model.MSTotal, _model.Fmt(6)), DoubleSpaced, _document)
         End With
         ReportPrinter.WriteSectionBreaks(_document)
     End Sub

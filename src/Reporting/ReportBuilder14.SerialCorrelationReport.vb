@@ -37,14 +37,14 @@ Partial NotInheritable Class ReportBuilder14
         'Actual data table
         ReportPrinter.WriteBlankLine(_document)
         ReportPrinter.ApplyTabStops(Col, _document)
-        ReportPrinter.Invoke("", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, _document)
-        ReportPrinter.Invoke(StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, _document)
+        ReportPrinter.WriteRow("", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, _document)
+        ReportPrinter.WriteRow(StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, _document)
         ReportPrinter.ApplyFormatting(_document, 0, 0)
         ' Each of the 8 rows holds three lags: r, r+8 and r+16. Together they cover lags 1 to 24,
         ' so SerialCorr must be indexable up to 24. _rowIndex is a field and is left at 9 after
         ' the loop.
         For _rowIndex = 1 To 8
-            ReportPrinter.Invoke(_rowIndex, DoubleSpaced, ValueFormatter.FormatValue(_model.Mat.SerialCorr(_rowIndex), _model.Fmt(2)), DoubleSpaced, _rowIndex + 8, DoubleSpaced, ValueFormatter.FormatValue(_model.Mat.SerialCorr(_rowIndex + 8), _model.Fmt(2)), DoubleSpaced, _rowIndex + 16, DoubleSpaced, ValueFormatter.FormatValue(_model.Mat.SerialCorr(_rowIndex + 16), _model.Fmt(2)), DoubleSpaced, _document)
+            ReportPrinter.WriteRow(_rowIndex, DoubleSpaced, ValueFormatter.FormatValue(_model.Mat.SerialCorr(_rowIndex), _model.Fmt(2)), DoubleSpaced, _rowIndex + 8, DoubleSpaced, ValueFormatter.FormatValue(_model.Mat.SerialCorr(_rowIndex + 8), _model.Fmt(2)), DoubleSpaced, _rowIndex + 16, DoubleSpaced, ValueFormatter.FormatValue(_model.Mat.SerialCorr(_rowIndex + 16), _model.Fmt(2)), DoubleSpaced, _document)
         Next
 
         'Messages

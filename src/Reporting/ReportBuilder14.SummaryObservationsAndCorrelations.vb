@@ -50,7 +50,7 @@ Partial Friend NotInheritable Class ReportBuilder14
 				ReportPrinter.WriteSectionTitle(StringTable.GetString(201097), 0, _document)
 				ReportPrinter.ApplyTabStops(PRRuler, _document)
 				ReportPrinter.WriteCells("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, _document)
-				ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(623777), 0, StringTable.GetString(204463), 0, StringTable.GetString(811639), 0, StringTable.GetString(81888), 0, StringTable.GetString(81903), 0, _document)
+				ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(623777), 0, StringTable.GetString(204463), 0, StringTable.GetString(811639), 0, StringTable.GetString(81888), 0, StringTable.GetString(81903), 0, _document)
 				ReportPrinter.ApplyFormatting(_document, 0, 0)
 			End If
 			_rowValues(1) = _model.Mdl.XLab(_rowIndex)

@@ -117,14 +117,14 @@ Namespace Reporting
                             ' The extra heading line appears only when NF is 1.
                             If _analysisData.NF = 1 Then
                                 ReportPrinter.ApplyFormatting(_headerType, 1, 0)
-                                ReportPrinter.Invoke("", 0, StringTable.GetString(959005), 0, StringTable.GetString(959005), 0, "", 0, StringTable.GetString(959005), 0, _headerType)
+                                ReportPrinter.WriteRow("", 0, StringTable.GetString(959005), 0, StringTable.GetString(959005), 0, "", 0, StringTable.GetString(959005), 0, _headerType)
                                 ReportPrinter.ApplyFormatting(_headerType, 1, 1)
                             End If
 
-                            ReportPrinter.Invoke("", 0, StringTable.GetString(632602), 0, StringTable.GetString(632602), 0, "", 0, StringTable.GetString(632602), 0, _headerType)
-                            ReportPrinter.Invoke("", 0, StringTable.GetString(802546), 0, StringTable.GetString(802546), 0, "", 0, StringTable.GetString(912726), 0, _headerType)
+                            ReportPrinter.WriteRow("", 0, StringTable.GetString(632602), 0, StringTable.GetString(632602), 0, "", 0, StringTable.GetString(632602), 0, _headerType)
+                            ReportPrinter.WriteRow("", 0, StringTable.GetString(802546), 0, StringTable.GetString(802546), 0, "", 0, StringTable.GetString(912726), 0, _headerType)
 
-                            ReportPrinter.Invoke(StringTable.GetString(423290), 0, StringTable.GetString(215447), 0, StringTable.GetString(912726), 0, StringTable.GetString(576102), 0, StringTable.GetString(942393), 0, _headerType)
+                            ReportPrinter.WriteRow(StringTable.GetString(423290), 0, StringTable.GetString(215447), 0, StringTable.GetString(912726), 0, StringTable.GetString(576102), 0, StringTable.GetString(942393), 0, _headerType)
                             ReportPrinter.ApplyFormatting(_headerType, 0, 0)
                         End If
 
@@ -141,7 +141,7 @@ Namespace Reporting
                             ' Prints the complement of Alpha: 0.95 gives 0.05.
                             _rowValues(5) = ValueFormatter.FormatValue(1 - .Alpha, _formatStrings(5))
                         End If
-                        ReportPrinter.Invoke(_rowValues(1), _columnGap, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _headerType)
+                        ReportPrinter.WriteRow(_rowValues(1), _columnGap, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _headerType)
 
                         'Are we at the end of a group
                         If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit Or _currentRow = _analysisData.NrowsH0 Then

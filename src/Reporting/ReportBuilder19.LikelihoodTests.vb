@@ -29,10 +29,10 @@ Partial Friend NotInheritable Class ReportBuilder19
                 ReportPrinter.ApplyFormatting(_headerType, 1, 1)
                 ReportPrinter.WriteSectionTitle(StringTable.GetString(654051), 0, _headerType)
                 ReportPrinter.ApplyFormatting(_headerType, 1, 1)
-                ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(959378), 0, "", 0, "", 0, _headerType)
-                ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(959395), 0, "", 0, "", 0, _headerType)
-                ReportPrinter.Invoke(StringTable.GetString(950907), 0, "", 0, StringTable.GetString(950943), 0, StringTable.GetString(950567), 0, StringTable.GetString(799954), 0, "", 0, _headerType)
-                ReportPrinter.Invoke(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(843034), 0, StringTable.GetString(960394), 0, StringTable.GetString(799963), 0, "", 0, _headerType)
+                ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(959378), 0, "", 0, "", 0, _headerType)
+                ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(959395), 0, "", 0, "", 0, _headerType)
+                ReportPrinter.WriteRow(StringTable.GetString(950907), 0, "", 0, StringTable.GetString(950943), 0, StringTable.GetString(950567), 0, StringTable.GetString(799954), 0, "", 0, _headerType)
+                ReportPrinter.WriteRow(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(843034), 0, StringTable.GetString(960394), 0, StringTable.GetString(799963), 0, "", 0, _headerType)
                 ReportPrinter.ApplyFormatting(_headerType, 0, 0)
             End If
             _linesOnPage = _linesOnPage + 1
@@ -74,9 +74,9 @@ Partial Friend NotInheritable Class ReportBuilder19
             ' that column left empty.
             If Len(_rowValues(1)) > _analysisData.NameLen Then
                 ReportPrinter.WriteCells(_rowValues(1), 0, _headerType)
-                ReportPrinter.Invoke("", 0, _rowValues(2), 0, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _headerType)
+                ReportPrinter.WriteRow("", 0, _rowValues(2), 0, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _headerType)
             Else
-                ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _headerType)
+                ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _headerType)
             End If
 
             ' Resets only while more term rows follow, so a page break never falls just before the

@@ -28,8 +28,8 @@ Namespace Reporting
                     Call ReportPrinter.WriteSectionTitle(StringTable.GetString(867281), 0, _headerType)
                     Call ReportPrinter.WriteBlankLine(_headerType)
                     Call ReportPrinter.ApplyTabStops(_rulers(8), _headerType)
-                    Call ReportPrinter.Invoke(StringTable.GetString(840588), 0, StringTable.GetString(840588), 0, StringTable.GetString(843027), 0, StringTable.GetString(650404), 0, StringTable.GetString(650404), 0, _headerType)
-                    Call ReportPrinter.Invoke(StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, StringTable.GetString(843034), 0, StringTable.GetString(340963), 0, StringTable.GetString(247822), 0, _headerType)
+                    Call ReportPrinter.WriteRow(StringTable.GetString(840588), 0, StringTable.GetString(840588), 0, StringTable.GetString(843027), 0, StringTable.GetString(650404), 0, StringTable.GetString(650404), 0, _headerType)
+                    Call ReportPrinter.WriteRow(StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, StringTable.GetString(843034), 0, StringTable.GetString(340963), 0, StringTable.GetString(247822), 0, _headerType)
                     Call ReportPrinter.ApplyFormatting(_headerType, 0, 0)
                 End If
 
@@ -73,7 +73,7 @@ Namespace Reporting
                 ' zero.
                 _rowValues(5) = ValueFormatter.FormatValue(_currentWeight - _maxX, _formatStrings(13))
                 _maxX = _currentWeight
-                Call ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _headerType)
+                Call ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _headerType)
 
                 ' Resetting the line count makes the next row reprint the title block and column
                 ' headings first.

@@ -64,16 +64,16 @@ Namespace Reporting
 					NoteWriter.AppendText(_notesPanel.RichTextBox_Notes, StringTable.GetString(659918))
 					ReportPrinter.WriteSectionTitle(StringTable.GetString(659918), 0, _headerType)
 					ReportPrinter.ApplyTabStops(_rulers(16), _headerType)
-					ReportPrinter.Invoke("", 0, "", 0, StringTable.GetString(958769), 0, "", 0, "", 0, "", 0, _headerType)
-					ReportPrinter.Invoke("", 0, "", 0, StringTable.GetString(958778), 0, "", 0, StringTable.GetString(958778), 0, "", 0, _headerType)
-					ReportPrinter.Invoke(StringTable.GetString(553675), 0, _analysisData.TimeLabel, 0, StringTable.GetString(57007), 0, "", 0, StringTable.GetString(57007), 0, "", 0, _headerType)
+					ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(958769), 0, "", 0, "", 0, "", 0, _headerType)
+					ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(958778), 0, "", 0, StringTable.GetString(958778), 0, "", 0, _headerType)
+					ReportPrinter.WriteRow(StringTable.GetString(553675), 0, _analysisData.TimeLabel, 0, StringTable.GetString(57007), 0, "", 0, StringTable.GetString(57007), 0, "", 0, _headerType)
 
 					ReportPrinter.ApplyFormatting(_headerType, 0, 0)
 
 				End If
 				' _columnGap goes only on the row number and magnitude columns. The heading rows
 				' use 0.
-				ReportPrinter.Invoke(_rowValues(1), _columnGap, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _headerType)
+				ReportPrinter.WriteRow(_rowValues(1), _columnGap, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _headerType)
 				_linesOnPage += 1
 				' Resetting the counter makes the next row start with the heading again.
 				If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit Then

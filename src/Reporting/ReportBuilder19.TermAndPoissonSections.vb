@@ -23,9 +23,9 @@ Namespace Reporting
                     ReportPrinter.ApplyFormatting(_headerType, 1, 1)
                     ReportPrinter.WriteSectionTitle(StringTable.GetString(867673), 0, _headerType)
                     ReportPrinter.ApplyFormatting(_headerType, 1, 1)
-                    ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(650404), 0, StringTable.GetString(959441), 0, "", 0, _headerType)
-                    ReportPrinter.Invoke(StringTable.GetString(950907), 0, "", 0, StringTable.GetString(843027), 0, StringTable.GetString(959460), 0, StringTable.GetString(959395), 0, "", 0, _headerType)
-                    ReportPrinter.Invoke(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(843034), 0, StringTable.GetString(950907), 0, StringTable.GetString(650404), 0, "", 0, _headerType)
+                    ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(650404), 0, StringTable.GetString(959441), 0, "", 0, _headerType)
+                    ReportPrinter.WriteRow(StringTable.GetString(950907), 0, "", 0, StringTable.GetString(843027), 0, StringTable.GetString(959460), 0, StringTable.GetString(959395), 0, "", 0, _headerType)
+                    ReportPrinter.WriteRow(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(843034), 0, StringTable.GetString(950907), 0, StringTable.GetString(650404), 0, "", 0, _headerType)
                     ReportPrinter.ApplyFormatting(_headerType, 0, 0)
                 End If
 
@@ -70,9 +70,9 @@ Namespace Reporting
                 ' on the next line with an empty first cell.
                 If Len(_rowValues(1)) > _analysisData.MaxNameLength Then
                     ReportPrinter.WriteCells(_rowValues(1), 0, _headerType)
-                    ReportPrinter.Invoke("", 0, _rowValues(2), 0, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _headerType)
+                    ReportPrinter.WriteRow("", 0, _rowValues(2), 0, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _headerType)
                 Else
-                    ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _headerType)
+                    ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _headerType)
                 End If
 
                 ' Resetting the counter makes the next pass print the title block again. The last

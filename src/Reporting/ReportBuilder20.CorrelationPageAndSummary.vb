@@ -35,8 +35,8 @@ Partial Friend NotInheritable Class ReportBuilder20
 
         ReportPrinter.ApplyFormatting(_reportSection, 1, 1)
         ReportPrinter.WriteCells(StringTable.GetString(800140), 0, _reportSection)
-        ReportPrinter.Invoke(StringTable.GetString(556896), 0, StringTable.GetString(119935), 0, StringTable.GetString(893779), 0, StringTable.GetString(892861), 0, StringTable.GetString(893802), 0, _reportSection)
-        ReportPrinter.Invoke(StringTable.GetString(800081), 0, StringTable.GetString(797856), 0, StringTable.GetString(893823), 0, StringTable.GetString(799963), 0, StringTable.GetString(892824) & _variableName & StringTable.GetString(36888), 0, _reportSection)
+        ReportPrinter.WriteRow(StringTable.GetString(556896), 0, StringTable.GetString(119935), 0, StringTable.GetString(893779), 0, StringTable.GetString(892861), 0, StringTable.GetString(893802), 0, _reportSection)
+        ReportPrinter.WriteRow(StringTable.GetString(800081), 0, StringTable.GetString(797856), 0, StringTable.GetString(893823), 0, StringTable.GetString(799963), 0, StringTable.GetString(892824) & _variableName & StringTable.GetString(36888), 0, _reportSection)
 
         ReportPrinter.ApplyFormatting(_reportSection, 0, 0)
 
@@ -53,8 +53,8 @@ Partial Friend NotInheritable Class ReportBuilder20
             denominatorMark = StringTable.GetString(199621)
         End If
 
-        ReportPrinter.Invoke(StringTable.GetString(805585), 0, _statsResult.Estimate, _defaultAlign, ValueFormatter.FormatValue(_statsResult.NumeratorStat, _numberFormats.TS), _defaultAlign, ValueFormatter.FormatValue(_statsResult.NumeratorProb, _numberFormats.Prob), _defaultAlign, numeratorMark, 0, _reportSection)
-        ReportPrinter.Invoke(StringTable.GetString(805548), 0, _statsResult.Estimate, _defaultAlign, ValueFormatter.FormatValue(_statsResult.DenominatorStat, _numberFormats.TS), _defaultAlign, ValueFormatter.FormatValue(_statsResult.DenominatorProb, _numberFormats.Prob), _defaultAlign, denominatorMark, 0, _reportSection)
+        ReportPrinter.WriteRow(StringTable.GetString(805585), 0, _statsResult.Estimate, _defaultAlign, ValueFormatter.FormatValue(_statsResult.NumeratorStat, _numberFormats.TS), _defaultAlign, ValueFormatter.FormatValue(_statsResult.NumeratorProb, _numberFormats.Prob), _defaultAlign, numeratorMark, 0, _reportSection)
+        ReportPrinter.WriteRow(StringTable.GetString(805548), 0, _statsResult.Estimate, _defaultAlign, ValueFormatter.FormatValue(_statsResult.DenominatorStat, _numberFormats.TS), _defaultAlign, ValueFormatter.FormatValue(_statsResult.DenominatorProb, _numberFormats.Prob), _defaultAlign, denominatorMark, 0, _reportSection)
 
         ReportPrinter.WriteBlankLine(_reportSection)
 
@@ -70,7 +70,7 @@ Partial Friend NotInheritable Class ReportBuilder20
 
         ReportPrinter.WriteCells(StringTable.GetString(800094), 0, _reportSection)
         ReportPrinter.WriteCells(StringTable.GetString(553478), 0, StringTable.GetString(553478), 0, StringTable.GetString(799926), 0, StringTable.GetString(204463), 0, _reportSection)
-        ReportPrinter.Invoke(StringTable.GetString(111410), 0, StringTable.GetString(623777), 0, StringTable.GetString(894073), 0, StringTable.GetString(805532), 0, StringTable.GetString(797137), 0, StringTable.GetString(11433), 0, _reportSection)
+        ReportPrinter.WriteRow(StringTable.GetString(111410), 0, StringTable.GetString(623777), 0, StringTable.GetString(894073), 0, StringTable.GetString(805532), 0, StringTable.GetString(797137), 0, StringTable.GetString(11433), 0, _reportSection)
 
         ReportPrinter.ApplyFormatting(_reportSection, 0, 0)
 
@@ -94,7 +94,7 @@ Partial Friend NotInheritable Class ReportBuilder20
 
             ' _columnTitles and _rankedItems are read from 1 to TermCount, so both need at least
             ' that upper bound.
-            ReportPrinter.Invoke(_columnTitles(i), 0, _rankedItems(i).Count, _defaultAlign, ValueFormatter.FormatValue(_rankedItems(i).LowerLimit, StringTable.GetString(894086)), _defaultAlign, ValueFormatter.FormatValue(_rankedItems(i).UpperLimit, StringTable.GetString(894086)), _defaultAlign, ValueFormatter.FormatValue(_rankedItems(i).TestStat, _numberFormats.TS), _defaultAlign, ValueFormatter.FormatValue(_rankedItems(i).MeanValue, _numberFormats.Mean), _defaultAlign, _reportSection)
+            ReportPrinter.WriteRow(_columnTitles(i), 0, _rankedItems(i).Count, _defaultAlign, ValueFormatter.FormatValue(_rankedItems(i).LowerLimit, StringTable.GetString(894086)), _defaultAlign, ValueFormatter.FormatValue(_rankedItems(i).UpperLimit, StringTable.GetString(894086)), _defaultAlign, ValueFormatter.FormatValue(_rankedItems(i).TestStat, _numberFormats.TS), _defaultAlign, ValueFormatter.FormatValue(_rankedItems(i).MeanValue, _numberFormats.Mean), _defaultAlign, _reportSection)
             ' The counter resets only after it passes PageLimit. With a limit of 40, headings come
             ' before terms 1, 42 and 83, giving 41 rows under each.
             If _itemCount > ReportSettings.PageLayout.PageLimit Then _itemCount = 0

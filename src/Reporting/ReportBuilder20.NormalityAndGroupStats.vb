@@ -91,8 +91,8 @@ Partial Friend NotInheritable Class ReportBuilder20
 		
 		ReportPrinter.ApplyFormatting(_reportSection, 1, 1)
 		ReportPrinter.WriteCells(StringTable.GetString(893755), 0, _reportSection)
-		ReportPrinter.Invoke(StringTable.GetString(893770), 0, StringTable.GetString(119935), 0, StringTable.GetString(893779), 0, StringTable.GetString(892861), 0, StringTable.GetString(893802), 0, _reportSection)
-		ReportPrinter.Invoke(StringTable.GetString(348075), 0, StringTable.GetString(797856), 0, StringTable.GetString(893823), 0, StringTable.GetString(799963), 0, StringTable.GetString(892824) & _titleSuffix & StringTable.GetString(36888), 0, _reportSection)
+		ReportPrinter.WriteRow(StringTable.GetString(893770), 0, StringTable.GetString(119935), 0, StringTable.GetString(893779), 0, StringTable.GetString(892861), 0, StringTable.GetString(893802), 0, _reportSection)
+		ReportPrinter.WriteRow(StringTable.GetString(348075), 0, StringTable.GetString(797856), 0, StringTable.GetString(893823), 0, StringTable.GetString(799963), 0, StringTable.GetString(892824) & _titleSuffix & StringTable.GetString(36888), 0, _reportSection)
 		ReportPrinter.ApplyFormatting(_reportSection, 0, 0)
 		
 		' The test is strict, so a probability equal to the threshold falls to the second string
@@ -111,8 +111,8 @@ Partial Friend NotInheritable Class ReportBuilder20
 		
 		' SampleSize goes out unformatted, while the statistic uses the TS format and the
 		' probability uses the Prob format.
-		ReportPrinter.Invoke(StringTable.GetString(893844), 0, _statsResult.SampleSize, _defaultAlign, ValueFormatter.FormatValue(_statsResult.Statistic1, _numberFormats.TS), _defaultAlign, ValueFormatter.FormatValue(_statsResult.ProbLevel1, _numberFormats.Prob), _defaultAlign, RejectStr, 0, _reportSection)
-		ReportPrinter.Invoke(StringTable.GetString(893925), 0, _statsResult.SampleSize, _defaultAlign, ValueFormatter.FormatValue(_statsResult.Statistic2, _numberFormats.TS), _defaultAlign, ValueFormatter.FormatValue(_statsResult.ProbLevel2, _numberFormats.Prob), _defaultAlign, RejectStr2, 0, _reportSection)
+		ReportPrinter.WriteRow(StringTable.GetString(893844), 0, _statsResult.SampleSize, _defaultAlign, ValueFormatter.FormatValue(_statsResult.Statistic1, _numberFormats.TS), _defaultAlign, ValueFormatter.FormatValue(_statsResult.ProbLevel1, _numberFormats.Prob), _defaultAlign, RejectStr, 0, _reportSection)
+		ReportPrinter.WriteRow(StringTable.GetString(893925), 0, _statsResult.SampleSize, _defaultAlign, ValueFormatter.FormatValue(_statsResult.Statistic2, _numberFormats.TS), _defaultAlign, ValueFormatter.FormatValue(_statsResult.ProbLevel2, _numberFormats.Prob), _defaultAlign, RejectStr2, 0, _reportSection)
 		
 		ReportPrinter.WriteBlankLine(_reportSection)
 	End Sub

@@ -47,8 +47,8 @@ Namespace Reporting
                     Call ReportPrinter.SetRulerSevenTabStops(_rulers(4), 8, 0.5, 2.1, 2.9, 3.7, 4.9, 6.2, 6.8, 7.5, 0, 0, 0, 0, 0, 0, 0, 0)
                     Call ReportPrinter.ApplyTabStops(_rulers(4), _reportSection)
 
-                    Call ReportPrinter.Invoke(StringTable.GetString(584088), 0, StringTable.GetString(119935), 0, StringTable.GetString(799489), 0, StringTable.GetString(799466), 0, StringTable.GetString(799241), 0, _reportSection)
-                    Call ReportPrinter.Invoke(StringTable.GetString(892678), 0, StringTable.GetString(797856), 0, StringTable.GetString(799637), 0, StringTable.GetString(799489), 0, StringTable.GetString(799415), 0, _reportSection)
+                    Call ReportPrinter.WriteRow(StringTable.GetString(584088), 0, StringTable.GetString(119935), 0, StringTable.GetString(799489), 0, StringTable.GetString(799466), 0, StringTable.GetString(799241), 0, _reportSection)
+                    Call ReportPrinter.WriteRow(StringTable.GetString(892678), 0, StringTable.GetString(797856), 0, StringTable.GetString(799637), 0, StringTable.GetString(799489), 0, StringTable.GetString(799415), 0, _reportSection)
 
                     Call ReportPrinter.ApplyFormatting(_reportSection, 0, 0)
                 End If
@@ -71,7 +71,7 @@ Namespace Reporting
                     _rowValues(1) = StringTable.GetString(340974)
                     _rowValues(4) = StringTable.GetString(892575)
                 End If
-                Call ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), 0, _rowValues(5), 0, _rowValues(3), 0, _rowValues(4), 0, _reportSection)
+                Call ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), 0, _rowValues(5), 0, _rowValues(3), 0, _rowValues(4), 0, _reportSection)
 
 
                 If _sectionIndex = ReportSettings.PageLayout.PageLimit Or LR = 2 Then

@@ -52,8 +52,8 @@ Partial Friend NotInheritable Class ReportBuilder21
         ReportPrinter.ApplyFormatting(Sheet, 1, 1)
         If IsAlternateLayout = 0 Then
             ReportPrinter.ApplyTabStops(_rulers(15), Sheet)
-            ReportPrinter.Invoke(RowTexts(1), 0, RowTexts(3), 0, RowTexts(4), 0, RowTexts(6), 0, RowTexts(7), 0, RowTexts(8), 0, RowTexts(9), 0, RowTexts(10), 0, RowTexts(11), 0, Sheet)
-            ReportPrinter.Invoke(RowValues(1), 0, RowValues(3), 0, RowValues(4), 0, RowValues(6), 0, RowValues(7), 0, RowValues(8), 0, RowValues(9), 0, RowValues(10), 0, RowValues(11), 0, Sheet)
+            ReportPrinter.WriteRow(RowTexts(1), 0, RowTexts(3), 0, RowTexts(4), 0, RowTexts(6), 0, RowTexts(7), 0, RowTexts(8), 0, RowTexts(9), 0, RowTexts(10), 0, RowTexts(11), 0, Sheet)
+            ReportPrinter.WriteRow(RowValues(1), 0, RowValues(3), 0, RowValues(4), 0, RowValues(6), 0, RowValues(7), 0, RowValues(8), 0, RowValues(9), 0, RowValues(10), 0, RowValues(11), 0, Sheet)
         Else
             ReportPrinter.ApplyTabStops(_rulers(11), Sheet)
             ReportPrinter.WriteRow(RowTexts(1), 0, RowTexts(3), 0, RowTexts(4), 0, RowTexts(5), 0, RowTexts(6), 0, RowTexts(7), 0, RowTexts(8), 0, RowTexts(9), 0, RowTexts(10), 0, RowTexts(11), 0, Sheet)

@@ -67,11 +67,11 @@ Partial Friend NotInheritable Class ReportBuilder21
 
         ReportPrinter.ApplyTabStops(_rulers(8), Sheet)
         ReportPrinter.ApplyFormatting(Sheet, 1, 1)
-        ReportPrinter.Invoke(StringTable.GetString(948944), 0, StringTable.GetString(948944), 0, _
+        ReportPrinter.WriteRow(StringTable.GetString(948944), 0, StringTable.GetString(948944), 0, _
         "", 0, StringTable.GetString(128886), 0, "", 0, StringTable.GetString(913405), 0, Sheet)
 
 
-        ReportPrinter.Invoke( _
+        ReportPrinter.WriteRow( _
                 StringTable.GetString(608678), 0, StringTable.GetString(340963), 0, StringTable.GetString(204463), 0, StringTable.GetString(811639), _
                  0, StringTable.GetString(413761), 0, StringTable.GetString(1290107), 0, Sheet)
 
@@ -120,7 +120,7 @@ Partial Friend NotInheritable Class ReportBuilder21
             ' _adjustmentRules.
             RowValues(6) = DataTypes(LabelIndex).X(RecordIndex)
 
-            ReportPrinter.Invoke(RowValues(1), 2, RowValues(2), 2, RowValues(3), 2, _
+            ReportPrinter.WriteRow(RowValues(1), 2, RowValues(2), 2, RowValues(3), 2, _
             RowValues(4), 2, RowValues(5), 2, RowValues(6), 2, Sheet)
             ' This check runs after the row is written. The row that passes PageLimit stays on its
             ' page, and the next record starts a new section. No section follows the last record.

@@ -132,9 +132,9 @@ Partial Friend NotInheritable Class ReportBuilder21
 
         ReportPrinter.ApplyFormatting(Sheet, 1, 1)
 
-        ReportPrinter.Invoke(StringTable.GetString(1290086), 0, "", 0, "", 0, StringTable.GetString(128886), 0, "", 0, StringTable.GetString(913405), 0, Sheet)
+        ReportPrinter.WriteRow(StringTable.GetString(1290086), 0, "", 0, "", 0, StringTable.GetString(128886), 0, "", 0, StringTable.GetString(913405), 0, Sheet)
 
-        ReportPrinter.Invoke(StringTable.GetString(608678), 0, StringTable.GetString(809229), 0, StringTable.GetString(204463), 0, StringTable.GetString(811639), 0, StringTable.GetString(413761), 0, StringTable.GetString(1290107), 0, Sheet)
+        ReportPrinter.WriteRow(StringTable.GetString(608678), 0, StringTable.GetString(809229), 0, StringTable.GetString(204463), 0, StringTable.GetString(811639), 0, StringTable.GetString(413761), 0, StringTable.GetString(1290107), 0, Sheet)
 
         ReportPrinter.ApplyFormatting(Sheet, 0, 0)
 
@@ -196,7 +196,7 @@ Partial Friend NotInheritable Class ReportBuilder21
                 RowValues(4) = ValueFormatter.FormatValue(.YValue, ReportSettings.NumberFormats(ValueColumnIndex))
             End With
 
-            ReportPrinter.Invoke(RowValues(1), 2, RowValues(2), 2, RowValues(3), 2, RowValues(4), 2, RowValues(5), 2, RowValues(6), 2, Sheet)
+            ReportPrinter.WriteRow(RowValues(1), 2, RowValues(2), 2, RowValues(3), 2, RowValues(4), 2, RowValues(5), 2, RowValues(6), 2, Sheet)
 
             ' Crossing the page limit clears the flag, so the next record first repeats the title
             ' block and column headers on the new page.

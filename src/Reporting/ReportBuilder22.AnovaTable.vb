@@ -19,7 +19,7 @@ Partial Friend NotInheritable Class ReportBuilder22
         ReportPrinter.WriteRow(ResourceStrings.GetText(799228), 0, ResourceStrings.GetText(797856), 0, ResourceStrings.GetText(650404), 0, ResourceStrings.GetText(799939), 0, ResourceStrings.GetText(800021), 0, ResourceStrings.GetText(799438), 0, ResourceStrings.GetText(799963),
                        0, ResourceStrings.GetText(37189) & RegressionData.AlphaTestsStr & ResourceStrings.GetText(920129), 0, _document)
         ReportPrinter.ApplyFormatting(_document, 0, 0)
-        If RegressionData.Model2.NoInt = 0 Then ReportPrinter.Invoke(ResourceStrings.GetText(387269), 0, 1 - RegressionData.Model2.NoInt, BlankSpan, "", 0, NumberFormatter.FormatValue(RegressionData.SSMean, RegressionData.Fmt(6)), BlankSpan, NumberFormatter.FormatValue(RegressionData.SSMean, RegressionData.Fmt(6)), BlankSpan, _document)
+        If RegressionData.Model2.NoInt = 0 Then ReportPrinter.WriteRow(ResourceStrings.GetText(387269), 0, 1 - RegressionData.Model2.NoInt, BlankSpan, "", 0, NumberFormatter.FormatValue(RegressionData.SSMean, RegressionData.Fmt(6)), BlankSpan, NumberFormatter.FormatValue(RegressionData.SSMean, RegressionData.Fmt(6)), BlankSpan, _document)
         ' Reset to the -1.7E+308 sentinel so the model row never shows a value left from an
         ' earlier run when FRatio is itself the sentinel.
         _dispersionValue = -1.7E+308
@@ -77,11 +77,11 @@ Partial Friend NotInheritable Class ReportBuilder22
         ' Slot 3 is reused as scratch; the error share is 1 - RSquare, blank when RSquare is
         ' negative.
         If RegressionData.RSquare >= 0.0 Then _rowValues(3) = NumberFormatter.FormatValue(1.0 - RegressionData.RSquare, RegressionData.Fmt(2)) Else _rowValues(3) = ""
-        ReportPrinter.Invoke(ResourceStrings.GetText(340974), 0, RegressionData.DFe, BlankSpan, _rowValues(3), BlankSpan, NumberFormatter.FormatValue(RegressionData.SSError, RegressionData.Fmt(6)), BlankSpan, NumberFormatter.FormatValue(RegressionData.MSError, RegressionData.Fmt(6)), BlankSpan, _document)
+        ReportPrinter.WriteRow(ResourceStrings.GetText(340974), 0, RegressionData.DFe, BlankSpan, _rowValues(3), BlankSpan, NumberFormatter.FormatValue(RegressionData.SSError, RegressionData.Fmt(6)), BlankSpan, NumberFormatter.FormatValue(RegressionData.MSError, RegressionData.Fmt(6)), BlankSpan, _document)
         If RegressionData.Model2.NoInt = 0 Then _rowValues(3) = ResourceStrings.GetText(851282) Else _rowValues(3) = ResourceStrings.GetText(553682)
         ' Total degrees of freedom are N - 1 with an intercept and N without, and its share is
         ' always 1.
-        ReportPrinter.Invoke(_rowValues(3), 0, RegressionData.N + RegressionData.Model2.NoInt - 1, BlankSpan, NumberFormatter.FormatValue(1, RegressionData.Fmt(2)), BlankSpan, NumberFormatter.FormatValue(RegressionData.SSTotal, RegressionData.Fmt(6)), BlankSpan, NumberFormatter.FormatValue(RegressionData.MSTotal, RegressionData.Fmt(6)), BlankSpan, _document)
+        ReportPrinter.WriteRow(_rowValues(3), 0, RegressionData.N + RegressionData.Model2.NoInt - 1, BlankSpan, NumberFormatter.FormatValue(1, RegressionData.Fmt(2)), BlankSpan, NumberFormatter.FormatValue(RegressionData.SSTotal, RegressionData.Fmt(6)), BlankSpan, NumberFormatter.FormatValue(RegressionData.MSTotal, RegressionData.Fmt(6)), BlankSpan, _document)
         ReportPrinter.WriteSectionBreaks(_document)
     End Sub
 

@@ -41,11 +41,11 @@ Partial Friend NotInheritable Class ReportBuilder22
                 ReportPrinter.ApplyTabStops(RL, _document)
                 ReportPrinter.ApplyFormatting(_document, 1, 0)
                 ' The lower and upper limit headings include the confidence level.
-                ReportPrinter.Invoke("", 0, StringTable.GetString(201726), 0, StringTable.GetString(128886), 0, StringTable.GetString(416322) & Results.ConfLevelStr & StringTable.GetString(29085), 0, StringTable.GetString(416393) & Results.ConfLevelStr & StringTable.GetString(29085), 0, "", 0, _document)
+                ReportPrinter.WriteRow("", 0, StringTable.GetString(201726), 0, StringTable.GetString(128886), 0, StringTable.GetString(416322) & Results.ConfLevelStr & StringTable.GetString(29085), 0, StringTable.GetString(416393) & Results.ConfLevelStr & StringTable.GetString(29085), 0, "", 0, _document)
                 ReportPrinter.ApplyFormatting(_document, 1, 1)
 
-                ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(340974), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, "", 0, _document)
-                ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(899406), 0, StringTable.GetString(899415), 0, StringTable.GetString(899615), 0, StringTable.GetString(899615), 0, "", 0, _document)
+                ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(340974), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, "", 0, _document)
+                ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(899406), 0, StringTable.GetString(899415), 0, StringTable.GetString(899615), 0, StringTable.GetString(899615), 0, "", 0, _document)
 
                 ReportPrinter.ApplyFormatting(_document, 0, 0)
             End If

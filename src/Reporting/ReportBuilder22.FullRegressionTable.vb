@@ -41,7 +41,7 @@ Namespace Reporting
 				' one degree of freedom and single mean square make SSMean both the sum of squares
 				' and the mean square.
 				If Results.Mdl.NoInt = 0 Then
-					Call ReportPrinter.Invoke(StringTable.GetString(387269), 0, 1 - Results.Mdl.NoInt, BlankSpan, "", 0, ValueFormatter.FormatValue(Results.SSMean, Results.Fmt(6)), BlankSpan, ValueFormatter.FormatValue(Results.SSMean, Results.Fmt(6)), BlankSpan, _document)
+					Call ReportPrinter.WriteRow(StringTable.GetString(387269), 0, 1 - Results.Mdl.NoInt, BlankSpan, "", 0, ValueFormatter.FormatValue(Results.SSMean, Results.Fmt(6)), BlankSpan, ValueFormatter.FormatValue(Results.SSMean, Results.Fmt(6)), BlankSpan, _document)
 				End If
 				' A negative R² leaves the cell blank; the second table prints RSquare without
 				' this check.
@@ -52,7 +52,7 @@ Namespace Reporting
 				' on the total row.
 				If Results.RSquare >= 0 Then _rowValues(3) = ValueFormatter.FormatValue(1.0# - Results.RSquare, Results.Fmt(2)) Else _rowValues(3) = ""
 
-				Call ReportPrinter.Invoke(StringTable.GetString(340974), 0, Results.DFe, BlankSpan, _rowValues(3), BlankSpan, ValueFormatter.FormatValue(Results.SSError, Results.Fmt(6)), BlankSpan, ValueFormatter.FormatValue(Results.MSError, Results.Fmt(6)), BlankSpan, _document)
+				Call ReportPrinter.WriteRow(StringTable.GetString(340974), 0, Results.DFe, BlankSpan, _rowValues(3), BlankSpan, ValueFormatter.FormatValue(Results.SSError, Results.Fmt(6)), BlankSpan, ValueFormatter.FormatValue(Results.MSError, Results.Fmt(6)), BlankSpan, _document)
 				If Results.Mdl.NoInt = 0 Then
 					_rowValues(3) = StringTable.GetString(851282)
 				Else
@@ -60,7 +60,7 @@ Namespace Reporting
 				End If
 				' Total degrees of freedom are N + NoInt - 1: with an intercept and N = 20 this is
 				' 19, and with NoInt = 1 it is 20.
-				Call ReportPrinter.Invoke(_rowValues(3), 0, Results.N + Results.Mdl.NoInt - 1, BlankSpan, ValueFormatter.FormatValue(1, Results.Fmt(2)), BlankSpan, ValueFormatter.FormatValue(Results.SSTotal, Results.Fmt(6)), BlankSpan, ValueFormatter.FormatValue(Results.MSTotal, Results.Fmt(6)), BlankSpan, _document)
+				Call ReportPrinter.WriteRow(_rowValues(3), 0, Results.N + Results.Mdl.NoInt - 1, BlankSpan, ValueFormatter.FormatValue(1, Results.Fmt(2)), BlankSpan, ValueFormatter.FormatValue(Results.SSTotal, Results.Fmt(6)), BlankSpan, ValueFormatter.FormatValue(Results.MSTotal, Results.Fmt(6)), BlankSpan, _document)
 				Call ReportPrinter.WriteSectionBreaks(_document)
 
 			End With

@@ -55,9 +55,9 @@ Partial Friend NotInheritable Class ReportBuilder22
                 ' with the data rows below.
                 Call ReportPrinter.ApplyTabStops(Section, _document)
 
-                Call ReportPrinter.Invoke("", 0, StringTable.GetString(1247236), 0, "", 0, "", 0, "", 0, "", 0, _document)
+                Call ReportPrinter.WriteRow("", 0, StringTable.GetString(1247236), 0, "", 0, "", 0, "", 0, "", 0, _document)
                 Call ReportPrinter.WriteCells(StringTable.GetString(1168057), 0, StringTable.GetString(1247259), 0, StringTable.GetString(1247278), 0, _document)
-                Call ReportPrinter.Invoke(StringTable.GetString(808574), 0, StringTable.GetString(821958), 0, StringTable.GetString(1165433), 0, StringTable.GetString(1165442), 0, StringTable.GetString(1165451), 0, StringTable.GetString(1165460), 0, _document)
+                Call ReportPrinter.WriteRow(StringTable.GetString(808574), 0, StringTable.GetString(821958), 0, StringTable.GetString(1165433), 0, StringTable.GetString(1165442), 0, StringTable.GetString(1165451), 0, StringTable.GetString(1165460), 0, _document)
 
                 ' This resets the formatting set for the headings so that data rows are written
                 ' without it.
@@ -76,7 +76,7 @@ Partial Friend NotInheritable Class ReportBuilder22
             _rowValues(5) = ValueFormatter.FormatValue(Results.Rob.R75(_rowIndex), Results.Fmt(14))
             _rowValues(6) = ValueFormatter.FormatValue(Results.Rob.R100(_rowIndex), Results.Fmt(14))
 
-            Call ReportPrinter.Invoke(_rowValues(1), BlankSpan, _rowValues(2), BlankSpan, _rowValues(3), BlankSpan, _rowValues(4), BlankSpan, _rowValues(5), BlankSpan, _rowValues(6), BlankSpan, _document)
+            Call ReportPrinter.WriteRow(_rowValues(1), BlankSpan, _rowValues(2), BlankSpan, _rowValues(3), BlankSpan, _rowValues(4), BlankSpan, _rowValues(5), BlankSpan, _rowValues(6), BlankSpan, _document)
 
 
             If ReportSettings.PageLayout.CurrentPage = ReportSettings.PageLayout.PageLimit Or _rowIndex = Results.Rob.iter Then
@@ -160,7 +160,7 @@ Partial Friend NotInheritable Class ReportBuilder22
 
                 Call ReportPrinter.WriteCells("", 0, StringTable.GetString(1247236), 0, _document)
                 Call ReportPrinter.WriteCells(StringTable.GetString(1168057), 0, StringTable.GetString(1247259), 0, _document)
-                Call ReportPrinter.Invoke(StringTable.GetString(808574), 0, StringTable.GetString(821958), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _document)
+                Call ReportPrinter.WriteRow(StringTable.GetString(808574), 0, StringTable.GetString(821958), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _document)
 
                 ReportPrinter.ApplyFormatting(_document, 0, 0)
 
@@ -195,7 +195,7 @@ Partial Friend NotInheritable Class ReportBuilder22
                 End If
             Next _columnIndex
 
-            Call ReportPrinter.Invoke(_rowValues(1), BlankSpan, _rowValues(2), BlankSpan, _rowValues(3), BlankSpan, _rowValues(4), BlankSpan, _rowValues(5), BlankSpan, _rowValues(6), BlankSpan, _document)
+            Call ReportPrinter.WriteRow(_rowValues(1), BlankSpan, _rowValues(2), BlankSpan, _rowValues(3), BlankSpan, _rowValues(4), BlankSpan, _rowValues(5), BlankSpan, _rowValues(6), BlankSpan, _document)
 
 
             If ReportSettings.PageLayout.CurrentPage = ReportSettings.PageLayout.PageLimit Or _rowIndex = Results.Rob.iter Then

@@ -107,9 +107,9 @@ Partial Friend NotInheritable Class ReportBuilder22
                             Call ReportPrinter.SetRulerSixTabStops(ruler1, 7, 0.5, 1.75, 3, 4.25, 5.5, 6.75, 7, 0, 1, 1, 1, 1, 1, 1)
                             Call ReportPrinter.ApplyTabStops(ruler1, _document)
                             Call ReportPrinter.ApplyFormatting(_document, 1, 0)
-                            Call ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, Results.ConfLevelStr & StringTable.GetString(912599), 0, Results.ConfLevelStr & StringTable.GetString(912614), 0, _document)
-                            Call ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, StringTable.GetString(906141), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, _document)
-                            Call ReportPrinter.Invoke(StringTable.GetString(553675), 0, Results.Mdl.VLab(Results.YPos), 0, Results.Mdl.VLab(Results.YPos), 0, StringTable.GetString(568862), 0, StringTable.GetString(797841), 0, StringTable.GetString(797841), 0, _document)
+                            Call ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, Results.ConfLevelStr & StringTable.GetString(912599), 0, Results.ConfLevelStr & StringTable.GetString(912614), 0, _document)
+                            Call ReportPrinter.WriteRow("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, StringTable.GetString(906141), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, _document)
+                            Call ReportPrinter.WriteRow(StringTable.GetString(553675), 0, Results.Mdl.VLab(Results.YPos), 0, Results.Mdl.VLab(Results.YPos), 0, StringTable.GetString(568862), 0, StringTable.GetString(797841), 0, StringTable.GetString(797841), 0, _document)
                             Call ReportPrinter.ApplyFormatting(_document, 0, 0)
                         End If
                         LinesOnPage = LinesOnPage + 1
@@ -122,7 +122,7 @@ Partial Friend NotInheritable Class ReportBuilder22
                         _rowValues(5) = ValueFormatter.FormatValue(_currentObservation.Pred.MeanLimits.Lower, Results.Fmt(14))
                         _rowValues(6) = ValueFormatter.FormatValue(_currentObservation.Pred.MeanLimits.Upper, Results.Fmt(14))
 
-                        Call ReportPrinter.Invoke(_rowValues(1), BlankSpan, _rowValues(2), BlankSpan, _rowValues(3), BlankSpan, _rowValues(4), BlankSpan, _rowValues(5), BlankSpan, _rowValues(6), BlankSpan, _document)
+                        Call ReportPrinter.WriteRow(_rowValues(1), BlankSpan, _rowValues(2), BlankSpan, _rowValues(3), BlankSpan, _rowValues(4), BlankSpan, _rowValues(5), BlankSpan, _rowValues(6), BlankSpan, _document)
 
                     End If
 
@@ -141,9 +141,9 @@ Partial Friend NotInheritable Class ReportBuilder22
                             Call ReportPrinter.SetRulerSixTabStops(ruler2, 7, 0.5, 1.75, 3, 4.25, 5.5, 6.75, 7, 0, 1, 1, 1, 1, 1, 1)
                             Call ReportPrinter.ApplyTabStops(ruler2, _document)
                             Call ReportPrinter.ApplyFormatting(_document, 1, 0)
-                            Call ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, Results.ConfLevelStr & StringTable.GetString(912599), 0, Results.ConfLevelStr & StringTable.GetString(912614), 0, _document)
-                            Call ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, StringTable.GetString(906141), 0, StringTable.GetString(906158), 0, StringTable.GetString(906158), 0, _document)
-                            Call ReportPrinter.Invoke(StringTable.GetString(553675), 0, Results.Mdl.VLab(Results.YPos), 0, Results.Mdl.VLab(Results.YPos), 0, StringTable.GetString(568862), 0, StringTable.GetString(863793), 0, StringTable.GetString(863793), 0, _document)
+                            Call ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, Results.ConfLevelStr & StringTable.GetString(912599), 0, Results.ConfLevelStr & StringTable.GetString(912614), 0, _document)
+                            Call ReportPrinter.WriteRow("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, StringTable.GetString(906141), 0, StringTable.GetString(906158), 0, StringTable.GetString(906158), 0, _document)
+                            Call ReportPrinter.WriteRow(StringTable.GetString(553675), 0, Results.Mdl.VLab(Results.YPos), 0, Results.Mdl.VLab(Results.YPos), 0, StringTable.GetString(568862), 0, StringTable.GetString(863793), 0, StringTable.GetString(863793), 0, _document)
                             Call ReportPrinter.ApplyFormatting(_document, 0, 0)
                         End If
                         LinesOnPage = LinesOnPage + 1
@@ -157,7 +157,7 @@ Partial Friend NotInheritable Class ReportBuilder22
                         _rowValues(5) = ValueFormatter.FormatValue(_currentObservation.Pred.PredLimits.Lower, Results.Fmt(14))
                         _rowValues(6) = ValueFormatter.FormatValue(_currentObservation.Pred.PredLimits.Upper, Results.Fmt(14))
 
-                        Call ReportPrinter.Invoke(_rowValues(1), BlankSpan, _rowValues(2), BlankSpan, _rowValues(3), BlankSpan, _rowValues(4), BlankSpan, _rowValues(5), BlankSpan, _rowValues(6), BlankSpan, _document)
+                        Call ReportPrinter.WriteRow(_rowValues(1), BlankSpan, _rowValues(2), BlankSpan, _rowValues(3), BlankSpan, _rowValues(4), BlankSpan, _rowValues(5), BlankSpan, _rowValues(6), BlankSpan, _document)
                     End If
 
                 Case 3
@@ -174,9 +174,9 @@ Partial Friend NotInheritable Class ReportBuilder22
                             Call ReportPrinter.SetRulerSixTabStops(ruler3, 7, 0.5, 1.75, 3, 4.25, 5.5, 6.75, 7, 0, 1, 1, 1, 1, 1, 1)
                             Call ReportPrinter.ApplyTabStops(ruler3, _document)
                             Call ReportPrinter.ApplyFormatting(_document, 1, 0)
-                            Call ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, StringTable.GetString(100909), 0, StringTable.GetString(841802), 0, _document)
-                            Call ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, "", 0, StringTable.GetString(804509), 0, StringTable.GetString(906181), 0, _document)
-                            Call ReportPrinter.Invoke(StringTable.GetString(553675), 0, Results.Mdl.VLab(Results.YPos), 0, Results.Mdl.VLab(Results.YPos), 0, StringTable.GetString(57007), 0, StringTable.GetString(340974), 0, StringTable.GetString(906196), 0, _document)
+                            Call ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, StringTable.GetString(100909), 0, StringTable.GetString(841802), 0, _document)
+                            Call ReportPrinter.WriteRow("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, "", 0, StringTable.GetString(804509), 0, StringTable.GetString(906181), 0, _document)
+                            Call ReportPrinter.WriteRow(StringTable.GetString(553675), 0, Results.Mdl.VLab(Results.YPos), 0, Results.Mdl.VLab(Results.YPos), 0, StringTable.GetString(57007), 0, StringTable.GetString(340974), 0, StringTable.GetString(906196), 0, _document)
                             Call ReportPrinter.ApplyFormatting(_document, 0, 0)
                         End If
                         LinesOnPage = LinesOnPage + 1
@@ -201,7 +201,7 @@ Partial Friend NotInheritable Class ReportBuilder22
                             _rowValues(5) = ValueFormatter.FormatValue(_rowValues(5), Results.Fmt(7))
 
                         End If
-                        Call ReportPrinter.Invoke(_rowValues(1), BlankSpan, _rowValues(2), BlankSpan, _rowValues(3), BlankSpan, _rowValues(4), BlankSpan, _rowValues(5), BlankSpan, _rowValues(6), BlankSpan, _document)
+                        Call ReportPrinter.WriteRow(_rowValues(1), BlankSpan, _rowValues(2), BlankSpan, _rowValues(3), BlankSpan, _rowValues(4), BlankSpan, _rowValues(5), BlankSpan, _rowValues(6), BlankSpan, _document)
 
                     End If
 
@@ -254,9 +254,9 @@ Partial Friend NotInheritable Class ReportBuilder22
                             Call ReportPrinter.SetRulerSixTabStops(ruler5, 7, 0.5, 1.75, 3, 4.25, 5.5, 6.75, 7, 0, 1, 1, 1, 1, 1, 1)
                             Call ReportPrinter.ApplyTabStops(ruler5, _document)
                             Call ReportPrinter.ApplyFormatting(_document, 1, 0)
-                            Call ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, StringTable.GetString(100909), 0, "", 0, _document)
-                            Call ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, "", 0, StringTable.GetString(804509), 0, StringTable.GetString(1168057), 0, _document)
-                            Call ReportPrinter.Invoke(StringTable.GetString(553675), 0, Results.Mdl.VLab(Results.YPos), 0, Results.Mdl.VLab(Results.YPos), 0, StringTable.GetString(57007), 0, StringTable.GetString(340974), 0, StringTable.GetString(809229), 0, _document)
+                            Call ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, StringTable.GetString(100909), 0, "", 0, _document)
+                            Call ReportPrinter.WriteRow("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, "", 0, StringTable.GetString(804509), 0, StringTable.GetString(1168057), 0, _document)
+                            Call ReportPrinter.WriteRow(StringTable.GetString(553675), 0, Results.Mdl.VLab(Results.YPos), 0, Results.Mdl.VLab(Results.YPos), 0, StringTable.GetString(57007), 0, StringTable.GetString(340974), 0, StringTable.GetString(809229), 0, _document)
                             Call ReportPrinter.ApplyFormatting(_document, 0, 0)
                         End If
                         LinesOnPage = LinesOnPage + 1
@@ -274,7 +274,7 @@ Partial Friend NotInheritable Class ReportBuilder22
                             _rowValues(5) = Math.Abs(_currentObservation.Pred.Change / _currentObservation.Estimate) * 100
                             _rowValues(5) = ValueFormatter.FormatValue(_rowValues(5), Results.Fmt(7))
                         End If
-                        Call ReportPrinter.Invoke(_rowValues(1), BlankSpan, _rowValues(2), BlankSpan, _rowValues(3), BlankSpan, _rowValues(4), BlankSpan, _rowValues(5), BlankSpan, _rowValues(6), BlankSpan, _document)
+                        Call ReportPrinter.WriteRow(_rowValues(1), BlankSpan, _rowValues(2), BlankSpan, _rowValues(3), BlankSpan, _rowValues(4), BlankSpan, _rowValues(5), BlankSpan, _rowValues(6), BlankSpan, _document)
 
                     End If
             End Select

@@ -210,13 +210,13 @@ Partial Friend NotInheritable Class ReportBuilder22
                 '                    {this sets up the dimension and displays the header}
                 ReportPrinter.ApplyTabStops(T1rC, _document)
 
-                ReportPrinter.Invoke("", 0, Tab & "Variable", 0, Tab & Tab, 0, "", 0,
+                ReportPrinter.WriteRow("", 0, Tab & "Variable", 0, Tab & Tab, 0, "", 0,
                                         Tab & Tab & Tab, 0, _document)
 
-                ReportPrinter.Invoke("Variance", 0, Tab & "Variance", 0,
+                ReportPrinter.WriteRow("Variance", 0, Tab & "Variance", 0,
                     "Maximum Change in Standard Errors", 0, "", 0, "", 0, _document)
 
-                ReportPrinter.Invoke("Effects", 0, Tab & "Inflation", 0, Tab & " When Observations (i,j)" _
+                ReportPrinter.WriteRow("Effects", 0, Tab & "Inflation", 0, Tab & " When Observations (i,j)" _
                                         , 0, Tab & "Are Deleted", 0, Tab & "Inverse" & Tab, 0, _document)
 
                 ReportPrinter.ApplyFormatting(_document, 0, 0)

@@ -39,10 +39,10 @@ Partial Friend NotInheritable Class ReportBuilder22
                 ReportPrinter.ApplyFormatting(_document, 1, 1)
                 ReportPrinter.WriteSectionTitle(StringTable.GetString(865430), 0, _document)
                 ReportPrinter.ApplyTabStops(ruler, _document)
-                ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, "", 0, StringTable.GetString(1113277), 0, _document)
-                ReportPrinter.Invoke("", 0, StringTable.GetString(650404), 0, StringTable.GetString(838557), 0, StringTable.GetString(862744), 0, StringTable.GetString(899426), 0, StringTable.GetString(1165619), 0, _document)
-                ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(1165642), 0, StringTable.GetString(1165642), 0, StringTable.GetString(1165642), 0, StringTable.GetString(799954), 0, StringTable.GetString(1165661), 0, _document)
-                ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(853160), 0, StringTable.GetString(853160), 0, StringTable.GetString(853160), 0, StringTable.GetString(799963), 0, StringTable.GetString(1165686), 0, _document)
+                ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, "", 0, StringTable.GetString(1113277), 0, _document)
+                ReportPrinter.WriteRow("", 0, StringTable.GetString(650404), 0, StringTable.GetString(838557), 0, StringTable.GetString(862744), 0, StringTable.GetString(899426), 0, StringTable.GetString(1165619), 0, _document)
+                ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(1165642), 0, StringTable.GetString(1165642), 0, StringTable.GetString(1165642), 0, StringTable.GetString(799954), 0, StringTable.GetString(1165661), 0, _document)
+                ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(853160), 0, StringTable.GetString(853160), 0, StringTable.GetString(853160), 0, StringTable.GetString(799963), 0, StringTable.GetString(1165686), 0, _document)
                 ReportPrinter.ApplyFormatting(_document, 0, 0)
             End If
 
@@ -232,7 +232,7 @@ Partial Friend NotInheritable Class ReportBuilder22
         ReportPrinter.WriteBlankLine(_document)
         ReportPrinter.ApplyTabStops(ruler, _document)
         ReportPrinter.WriteCells(StringTable.GetString(929116), 0, StringTable.GetString(929187), 0, StringTable.GetString(929212), 0, StringTable.GetString(929305), 0, _document)
-        ReportPrinter.Invoke(StringTable.GetString(796405), 0, StringTable.GetString(811864), 0, StringTable.GetString(929338), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _document)
+        ReportPrinter.WriteRow(StringTable.GetString(796405), 0, StringTable.GetString(811864), 0, StringTable.GetString(929338), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _document)
         ReportPrinter.ApplyFormatting(_document, 0, 0)
 
     End Sub

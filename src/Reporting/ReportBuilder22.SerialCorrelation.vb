@@ -40,14 +40,14 @@ Partial Friend NotInheritable Class ReportBuilder22
       ReportPrinter.WriteSectionTitle(StringTable.GetString(1164581), 0, _document)
       ReportPrinter.WriteBlankLine(_document)
       ReportPrinter.ApplyTabStops(ruler1, _document)
-      ReportPrinter.Invoke("", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, _document)
-      ReportPrinter.Invoke(StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, _document)
+      ReportPrinter.WriteRow("", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, _document)
+      ReportPrinter.WriteRow(StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, _document)
       ReportPrinter.ApplyFormatting(_document, 0, 0)
 
       'Insert the lags in three columns
       For _rowIndex = 1 To 8
          ' Row i holds lags i, i+8 and i+16, so SerialCorr must have entries for lags 1 to 24.
-         ReportPrinter.Invoke(_rowIndex, BlankSpan, ValueFormatter.FormatValue(Results.Mat.SerialCorr(_rowIndex), Results.Fmt(2)), BlankSpan,
+         ReportPrinter.WriteRow(_rowIndex, BlankSpan, ValueFormatter.FormatValue(Results.Mat.SerialCorr(_rowIndex), Results.Fmt(2)), BlankSpan,
                               _rowIndex + 8, BlankSpan, ValueFormatter.FormatValue(Results.Mat.SerialCorr(_rowIndex + 8), Results.Fmt(2)), BlankSpan,
                               _rowIndex + 16, BlankSpan, ValueFormatter.FormatValue(Results.Mat.SerialCorr(_rowIndex + 16), Results.Fmt(2)), BlankSpan, _document)
       Next

@@ -21,10 +21,10 @@ Partial Friend NotInheritable Class ReportBuilder23
                 Call ReportPrinter.WriteSectionTitle(StringTable.GetString(867281), 0, _header)
                 Call ReportPrinter.WriteBlankLine(_header)
                 Call ReportPrinter.ApplyTabStops(_rulers(8), _header)
-                Call ReportPrinter.Invoke(StringTable.GetString(840588), 0, StringTable.GetString(840588), 0, _
+                Call ReportPrinter.WriteRow(StringTable.GetString(840588), 0, StringTable.GetString(840588), 0, _
                     StringTable.GetString(843027), 0, StringTable.GetString(650404), 0, _
                     StringTable.GetString(650404), 0, _header)
-                Call ReportPrinter.Invoke(StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, _
+                Call ReportPrinter.WriteRow(StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, _
                     StringTable.GetString(843034), 0, StringTable.GetString(340963), 0, _
                     StringTable.GetString(247822), 0, _header)
                 Call ReportPrinter.ApplyFormatting(_header, 0, 0)
@@ -58,7 +58,7 @@ Partial Friend NotInheritable Class ReportBuilder23
             ' column is the step-to-step change; it starts at 0.
             _rowValues(5) = ValueFormatter.FormatValue(_probability - _previousLogLike, _labels(13))
             _previousLogLike = _probability
-            Call ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), _blankValue, _rowValues(3), _blankValue, _
+            Call ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _blankValue, _rowValues(3), _blankValue, _
                 _rowValues(4), _blankValue, _rowValues(5), _blankValue, _header)
             ' Resetting the count makes the next row reprint the title and column headings.
             If _linesOnPage = ReportSettings.PageLayout.PageLimit Or _currentX = _analysis.MaxStep Then

@@ -86,12 +86,12 @@ Private Sub WriteDataRows()
      ' The extra heading line appears only when a covariate was added.
      If (_analysis.AddCovariate = 1) Then
       Call ReportPrinter.ApplyFormatting(_header, 1, 0)
-      Call ReportPrinter.Invoke("", 0, StringTable.GetString(959005), 0, StringTable.GetString(959005), 0, "", 0, StringTable.GetString(959005), 0, _header)
+      Call ReportPrinter.WriteRow("", 0, StringTable.GetString(959005), 0, StringTable.GetString(959005), 0, "", 0, StringTable.GetString(959005), 0, _header)
       Call ReportPrinter.ApplyFormatting(_header, 1, 1)
      End If
-     Call ReportPrinter.Invoke("", 0, StringTable.GetString(632602), 0, StringTable.GetString(632602), 0, "", 0, StringTable.GetString(632602), 0, _header)
-     Call ReportPrinter.Invoke("", 0, StringTable.GetString(802546), 0, StringTable.GetString(802546), 0, "", 0, StringTable.GetString(912726), 0, _header)
-     Call ReportPrinter.Invoke(StringTable.GetString(423290), 0, StringTable.GetString(215447), 0, StringTable.GetString(912726), 0, StringTable.GetString(576102), 0, StringTable.GetString(942393), 0, _header)
+     Call ReportPrinter.WriteRow("", 0, StringTable.GetString(632602), 0, StringTable.GetString(632602), 0, "", 0, StringTable.GetString(632602), 0, _header)
+     Call ReportPrinter.WriteRow("", 0, StringTable.GetString(802546), 0, StringTable.GetString(802546), 0, "", 0, StringTable.GetString(912726), 0, _header)
+     Call ReportPrinter.WriteRow(StringTable.GetString(423290), 0, StringTable.GetString(215447), 0, StringTable.GetString(912726), 0, StringTable.GetString(576102), 0, StringTable.GetString(942393), 0, _header)
      Call ReportPrinter.ApplyFormatting(_header, 0, 0)
     End If
     _linesOnPage = _linesOnPage + 1 'Increment the row counter for this page
@@ -104,7 +104,7 @@ Private Sub WriteDataRows()
      ' The last column is the complement of Alpha. For example, Alpha = 0.05 prints 0.95.
      _rowValues(5) = ValueFormatter.FormatValue(1 - _records(_rowIndex2).Alpha, _labels(5))
     End If
-    Call ReportPrinter.Invoke(_rowValues(1), _blankValue, _rowValues(2), _blankValue, _rowValues(3), _blankValue, _rowValues(4), _blankValue, _rowValues(5), _blankValue, _header)
+    Call ReportPrinter.WriteRow(_rowValues(1), _blankValue, _rowValues(2), _blankValue, _rowValues(3), _blankValue, _rowValues(4), _blankValue, _rowValues(5), _blankValue, _header)
     If (ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit Or _rowIndex2 = _analysis.RecordCount) Then _linesOnPage = 0
     _lengthLimit = _records(_rowIndex2).Row1
    End If

@@ -21,9 +21,9 @@ Namespace Reporting
                     ReportPrinter.ApplyFormatting(_header, 1, 1)
                     ReportPrinter.WriteSectionTitle(StringTable.GetString(867673), 0, _header)
                     ReportPrinter.ApplyFormatting(_header, 1, 1)
-                    ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(650404), 0, StringTable.GetString(959441), 0, "", 0, _header)
-                    ReportPrinter.Invoke(StringTable.GetString(950907), 0, "", 0, StringTable.GetString(843027), 0, StringTable.GetString(959460), 0, StringTable.GetString(959395), 0, "", 0, _header)
-                    ReportPrinter.Invoke(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(843034), 0, StringTable.GetString(950907), 0, StringTable.GetString(650404), 0, "", 0, _header)
+                    ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(650404), 0, StringTable.GetString(959441), 0, "", 0, _header)
+                    ReportPrinter.WriteRow(StringTable.GetString(950907), 0, "", 0, StringTable.GetString(843027), 0, StringTable.GetString(959460), 0, StringTable.GetString(959395), 0, "", 0, _header)
+                    ReportPrinter.WriteRow(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(843034), 0, StringTable.GetString(950907), 0, StringTable.GetString(650404), 0, "", 0, _header)
                     ReportPrinter.ApplyFormatting(_header, 0, 0)
                 End If
 
@@ -74,10 +74,10 @@ Namespace Reporting
                 Select Case Len(_rowValues(1))
                     Case Is > _analysis.WordWrapLength
                         ReportPrinter.WriteCells(_rowValues(1), 0, _header)
-                        ReportPrinter.Invoke("", 0,
+                        ReportPrinter.WriteRow("", 0,
                         _rowValues(2), 0, _rowValues(3), _blankValue, _rowValues(4), _blankValue, _rowValues(5), _blankValue, _rowValues(6), _blankValue, _header)
                     Case Else
-                        ReportPrinter.Invoke(_rowValues(1), 0,
+                        ReportPrinter.WriteRow(_rowValues(1), 0,
                         _rowValues(2), _blankValue, _rowValues(3), _blankValue, _rowValues(4), _blankValue, _rowValues(5), _blankValue, _rowValues(6), _blankValue, _header)
                 End Select
 

@@ -26,11 +26,11 @@ Partial Friend NotInheritable Class ReportBuilder23
                 ReportPrinter.WriteSectionTitle(StringTable.GetString(654051), 0, _header)
                 ReportPrinter.ApplyFormatting(_header, 1, 1)
 
-                ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(959378), 0, "", 0, "", 0, _header)
-                ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(959395), 0, "", 0, "", 0, _header)
+                ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(959378), 0, "", 0, "", 0, _header)
+                ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(959395), 0, "", 0, "", 0, _header)
 
-                ReportPrinter.Invoke(StringTable.GetString(950907), 0, "", 0, StringTable.GetString(950943), 0, StringTable.GetString(950567), 0, StringTable.GetString(799954), 0, "", 0, _header)
-                ReportPrinter.Invoke(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(843034), 0, StringTable.GetString(960394), 0, StringTable.GetString(799963), 0, "", 0, _header)
+                ReportPrinter.WriteRow(StringTable.GetString(950907), 0, "", 0, StringTable.GetString(950943), 0, StringTable.GetString(950567), 0, StringTable.GetString(799954), 0, "", 0, _header)
+                ReportPrinter.WriteRow(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(843034), 0, StringTable.GetString(960394), 0, StringTable.GetString(799963), 0, "", 0, _header)
 
                 ReportPrinter.ApplyFormatting(_header, 0, 0)
             End If
@@ -76,9 +76,9 @@ Partial Friend NotInheritable Class ReportBuilder23
             ' next line under an empty first cell.
             If Len(_rowValues(1)) > _analysis.MaxLabelLength Then
                 ReportPrinter.WriteCells(_rowValues(1), 0, _header)
-                ReportPrinter.Invoke("", 0, _rowValues(2), 0, _rowValues(3), _blankValue, _rowValues(4), _blankValue, _rowValues(5), _blankValue, _rowValues(6), _blankValue, _header)
+                ReportPrinter.WriteRow("", 0, _rowValues(2), 0, _rowValues(3), _blankValue, _rowValues(4), _blankValue, _rowValues(5), _blankValue, _rowValues(6), _blankValue, _header)
             Else
-                ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), _blankValue, _rowValues(3), _blankValue, _rowValues(4), _blankValue, _rowValues(5), _blankValue, _rowValues(6), _blankValue, _header)
+                ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _blankValue, _rowValues(3), _blankValue, _rowValues(4), _blankValue, _rowValues(5), _blankValue, _rowValues(6), _blankValue, _header)
             End If
 
             ' Resetting the count makes the next pass rewrite the headings. It is skipped after

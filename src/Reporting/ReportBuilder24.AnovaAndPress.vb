@@ -59,7 +59,7 @@ Namespace Reporting
             If _modelResults.Mdl.NoInt = 0 Then
                 ' With an intercept the degrees of freedom are 1 - 0 = 1, so the mean square
                 ' equals the sum of squares.
-                ReportPrinter.Invoke(StringTable.GetString(387269), 0, 1 - _modelResults.Mdl.NoInt, DecimalPlaces, "", 0, ValueFormatter.FormatValue(_modelResults.SSMean, _modelResults.Fmt(6)), DecimalPlaces, ValueFormatter.FormatValue(_modelResults.SSMean, _modelResults.Fmt(6)), DecimalPlaces, _header)
+                ReportPrinter.WriteRow(StringTable.GetString(387269), 0, 1 - _modelResults.Mdl.NoInt, DecimalPlaces, "", 0, ValueFormatter.FormatValue(_modelResults.SSMean, _modelResults.Fmt(6)), DecimalPlaces, ValueFormatter.FormatValue(_modelResults.SSMean, _modelResults.Fmt(6)), DecimalPlaces, _header)
             End If
             ' -1.7E+308 is the missing-value marker. Power stays missing when there is no F-ratio
             ' or no error degrees of freedom.
@@ -88,7 +88,7 @@ Namespace Reporting
             Else
                 _rowValues(3) = ""
             End If
-            ReportPrinter.Invoke(StringTable.GetString(340974), 0, _modelResults.DFe, DecimalPlaces, _rowValues(3), DecimalPlaces, ValueFormatter.FormatValue(_modelResults.SSError, _modelResults.Fmt(6)), DecimalPlaces, ValueFormatter.FormatValue(_modelResults.MSError, _modelResults.Fmt(6)), DecimalPlaces, _header)
+            ReportPrinter.WriteRow(StringTable.GetString(340974), 0, _modelResults.DFe, DecimalPlaces, _rowValues(3), DecimalPlaces, ValueFormatter.FormatValue(_modelResults.SSError, _modelResults.Fmt(6)), DecimalPlaces, ValueFormatter.FormatValue(_modelResults.MSError, _modelResults.Fmt(6)), DecimalPlaces, _header)
             If _modelResults.Mdl.NoInt = 0 Then
                 _rowValues(3) = StringTable.GetString(851282)
             Else
@@ -96,7 +96,7 @@ Namespace Reporting
             End If
             ' Total degrees of freedom are N + NoInt - 1. For N = 20 this gives 19 with an
             ' intercept and 20 when NoInt is 1.
-            ReportPrinter.Invoke(_rowValues(3), 0, _modelResults.N + _modelResults.Mdl.NoInt - 1, DecimalPlaces, ValueFormatter.FormatValue(1, _modelResults.Fmt(2)), DecimalPlaces, ValueFormatter.FormatValue(_modelResults.SSTotal, _modelResults.Fmt(6)), DecimalPlaces, ValueFormatter.FormatValue(_modelResults.MSTotal, _modelResults.Fmt(6)), DecimalPlaces, _header)
+            ReportPrinter.WriteRow(_rowValues(3), 0, _modelResults.N + _modelResults.Mdl.NoInt - 1, DecimalPlaces, ValueFormatter.FormatValue(1, _modelResults.Fmt(2)), DecimalPlaces, ValueFormatter.FormatValue(_modelResults.SSTotal, _modelResults.Fmt(6)), DecimalPlaces, ValueFormatter.FormatValue(_modelResults.MSTotal, _modelResults.Fmt(6)), DecimalPlaces, _header)
             ReportPrinter.WriteSectionBreaks(_header)        '## BOTTOM LINE
         End Sub
 

@@ -46,7 +46,7 @@ Partial Friend NotInheritable Class ReportBuilder24
 		ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(799926), 0, StringTable.GetString(204463), 0, "", 0, StringTable.GetString(799954), 0, StringTable.GetString(797452), 0, _header)
 		ReportPrinter.WriteRow(StringTable.GetString(799228), 0, StringTable.GetString(797856), 0, StringTable.GetString(650404), 0, StringTable.GetString(799939), 0, StringTable.GetString(800021), 0, StringTable.GetString(799438), 0, StringTable.GetString(799963), 0, StringTable.GetString(37189) & AlphaTestsStr & StringTable.GetString(920129), 0, _header)
 		ReportPrinter.ApplyFormatting(_header, 0, 0)
-		If Mdl.NoInt = 0 Then ReportPrinter.Invoke(StringTable.GetString(387269), 0, 1 - Mdl.NoInt, DecimalPlaces, "", 0, ValueFormatter.FormatValue(SSMean, Fmt(6)), DecimalPlaces, ValueFormatter.FormatValue(SSMean, Fmt(6)), DecimalPlaces, _header)
+		If Mdl.NoInt = 0 Then ReportPrinter.WriteRow(StringTable.GetString(387269), 0, 1 - Mdl.NoInt, DecimalPlaces, "", 0, ValueFormatter.FormatValue(SSMean, Fmt(6)), DecimalPlaces, ValueFormatter.FormatValue(SSMean, Fmt(6)), DecimalPlaces, _header)
 		' -1.7E+308 marks a value as missing. The model power keeps it unless the model F-ratio
 		' exists and the error df is positive.
 		_alphaValue = -1.7E+308
@@ -126,10 +126,10 @@ Partial Friend NotInheritable Class ReportBuilder24
 
 		' The error share is 1 - RSquare. It is left blank when RSquare is negative.
 		If RSquare >= 0 Then _rowValues(3) = ValueFormatter.FormatValue(1.0# - RSquare, Fmt(2)) Else _rowValues(3) = ""
-		ReportPrinter.Invoke(StringTable.GetString(340974), 0, DFe, DecimalPlaces, _rowValues(3), DecimalPlaces, ValueFormatter.FormatValue(SSError, Fmt(6)), DecimalPlaces, ValueFormatter.FormatValue(MSError, Fmt(6)), DecimalPlaces, _header)
+		ReportPrinter.WriteRow(StringTable.GetString(340974), 0, DFe, DecimalPlaces, _rowValues(3), DecimalPlaces, ValueFormatter.FormatValue(SSError, Fmt(6)), DecimalPlaces, ValueFormatter.FormatValue(MSError, Fmt(6)), DecimalPlaces, _header)
 		If Mdl.NoInt = 0 Then _rowValues(3) = StringTable.GetString(851282) Else _rowValues(3) = StringTable.GetString(553682)
 		' Total df is N - 1 with an intercept and N without one.
-		ReportPrinter.Invoke(_rowValues(3), 0, N + Mdl.NoInt - 1, DecimalPlaces, ValueFormatter.FormatValue(1, Fmt(2)), DecimalPlaces, ValueFormatter.FormatValue(SSTotal, Fmt(6)), DecimalPlaces, ValueFormatter.FormatValue(MSTotal, Fmt(6)), DecimalPlaces, _header)
+		ReportPrinter.WriteRow(_rowValues(3), 0, N + Mdl.NoInt - 1, DecimalPlaces, ValueFormatter.FormatValue(1, Fmt(2)), DecimalPlaces, ValueFormatter.FormatValue(SSTotal, Fmt(6)), DecimalPlaces, ValueFormatter.FormatValue(MSTotal, Fmt(6)), DecimalPlaces, _header)
 		ReportPrinter.WriteSectionBreaks(_header)
 
 	End Sub

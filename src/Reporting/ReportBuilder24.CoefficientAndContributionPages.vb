@@ -75,11 +75,11 @@ Private Sub WriteFirstReportSection()
 			ReportPrinter.ApplyFormatting(_header, 1, 0)
 			ReportPrinter.WriteBlankLine(_header)
 
-			ReportPrinter.Invoke("", 0, StringTable.GetString(201726), 0, StringTable.GetString(128886), 0, StringTable.GetString(416322) + _modelResults.ConfLevelStr + StringTable.GetString(29085), 0, StringTable.GetString(416393) + _modelResults.ConfLevelStr + StringTable.GetString(29085), 0, "", 0, _header)
+			ReportPrinter.WriteRow("", 0, StringTable.GetString(201726), 0, StringTable.GetString(128886), 0, StringTable.GetString(416322) + _modelResults.ConfLevelStr + StringTable.GetString(29085), 0, StringTable.GetString(416393) + _modelResults.ConfLevelStr + StringTable.GetString(29085), 0, "", 0, _header)
 			ReportPrinter.ApplyFormatting(_header, 1, 1)
 
-			ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(340974), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, "", 0, _header)
-			ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(899406), 0, StringTable.GetString(899415), 0, StringTable.GetString(899615), 0, StringTable.GetString(899615), 0, "", 0, _header)
+			ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(340974), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, "", 0, _header)
+			ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(899406), 0, StringTable.GetString(899415), 0, StringTable.GetString(899615), 0, StringTable.GetString(899615), 0, "", 0, _header)
 			ReportPrinter.ApplyFormatting(_header, 0, 0)
 
 		End If
@@ -185,10 +185,10 @@ Private Sub WriteSecondReportSection()
 
 			ReportPrinter.ApplyTabStops(LabRuler, _header)
 
-			ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, "", 0, StringTable.GetString(1113277), 0, _header)
-			ReportPrinter.Invoke("", 0, StringTable.GetString(650404), 0, StringTable.GetString(838557), 0, StringTable.GetString(862744), 0, StringTable.GetString(899426), 0, StringTable.GetString(1165619), 0, _header)
-			ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(1165642), 0, StringTable.GetString(1165642), 0, StringTable.GetString(1165642), 0, StringTable.GetString(799954), 0, StringTable.GetString(1165661), 0, _header)
-			ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(853160), 0, StringTable.GetString(853160), 0, StringTable.GetString(853160), 0, StringTable.GetString(799963), 0, StringTable.GetString(1165686), 0, _header)
+			ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, "", 0, StringTable.GetString(1113277), 0, _header)
+			ReportPrinter.WriteRow("", 0, StringTable.GetString(650404), 0, StringTable.GetString(838557), 0, StringTable.GetString(862744), 0, StringTable.GetString(899426), 0, StringTable.GetString(1165619), 0, _header)
+			ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(1165642), 0, StringTable.GetString(1165642), 0, StringTable.GetString(1165642), 0, StringTable.GetString(799954), 0, StringTable.GetString(1165661), 0, _header)
+			ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(853160), 0, StringTable.GetString(853160), 0, StringTable.GetString(853160), 0, StringTable.GetString(799963), 0, StringTable.GetString(1165686), 0, _header)
 			ReportPrinter.ApplyFormatting(_header, 0, 0)
 
 		End If

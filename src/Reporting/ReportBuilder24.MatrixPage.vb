@@ -124,7 +124,7 @@ Partial NotInheritable Class ReportBuilder24
 		Call ReportPrinter.WriteBlankLine(_header)
 		Call ReportPrinter.ApplyTabStops(XX, _header)
 		Call ReportPrinter.WriteCells(StringTable.GetString(929116), 0, StringTable.GetString(929187), 0, StringTable.GetString(929212), 0, StringTable.GetString(929305), 0, _header)
-		Call ReportPrinter.Invoke(StringTable.GetString(796405), 0, StringTable.GetString(811864), 0, StringTable.GetString(929338), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _header)
+		Call ReportPrinter.WriteRow(StringTable.GetString(796405), 0, StringTable.GetString(811864), 0, StringTable.GetString(929338), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _header)
 		Call ReportPrinter.ApplyFormatting(_header, 0, 0)
 
 	End Sub

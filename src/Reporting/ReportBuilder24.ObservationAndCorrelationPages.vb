@@ -64,7 +64,7 @@ Namespace Reporting
                     ReportPrinter.WriteSectionTitle(StringTable.GetString(201097), 0, _header)
                     ReportPrinter.ApplyTabStops(Ruler, _header)
                     ReportPrinter.WriteCells("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, _header)
-                    ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(623777), 0, StringTable.GetString(204463), 0, StringTable.GetString(811639), 0, StringTable.GetString(81888), 0, StringTable.GetString(81903), 0, _header)
+                    ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(623777), 0, StringTable.GetString(204463), 0, StringTable.GetString(811639), 0, StringTable.GetString(81888), 0, StringTable.GetString(81903), 0, _header)
                     ReportPrinter.ApplyFormatting(_header, 0, 0)
                 End If
 

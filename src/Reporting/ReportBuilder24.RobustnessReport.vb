@@ -171,7 +171,7 @@ Partial Friend NotInheritable Class ReportBuilder24
                 ReportPrinter.ApplyTabStops(RRule, _header)
                 ReportPrinter.WriteCells(StringTable.GetString(841897), 0, StringTable.GetString(841908), 0, StringTable.GetString(1165246), 0, _header)
 
-                ReportPrinter.Invoke(StringTable.GetString(808514), 0, StringTable.GetString(1165410), 0, StringTable.GetString(1165433), 0, StringTable.GetString(1165442), 0, StringTable.GetString(1165451), 0, StringTable.GetString(1165460), 0, _header)
+                ReportPrinter.WriteRow(StringTable.GetString(808514), 0, StringTable.GetString(1165410), 0, StringTable.GetString(1165433), 0, StringTable.GetString(1165442), 0, StringTable.GetString(1165451), 0, StringTable.GetString(1165460), 0, _header)
                 ReportPrinter.ApplyFormatting(_header, 0, 0)
             End If
 
@@ -184,7 +184,7 @@ Partial Friend NotInheritable Class ReportBuilder24
             _rowValues(5) = ValueFormatter.FormatValue(_modelResults.Rob.R75(_rowIndex), _modelResults.Fmt(14))
             _rowValues(6) = ValueFormatter.FormatValue(_modelResults.Rob.R100(_rowIndex), _modelResults.Fmt(14))
             ' The iteration number is passed as is, not through ValueFormatter.
-            ReportPrinter.Invoke(_rowValues(1), DecimalPlaces, _rowValues(2), DecimalPlaces, _rowValues(3), DecimalPlaces, _rowValues(4), DecimalPlaces, _rowValues(5), DecimalPlaces, _rowValues(6), DecimalPlaces, _header)
+            ReportPrinter.WriteRow(_rowValues(1), DecimalPlaces, _rowValues(2), DecimalPlaces, _rowValues(3), DecimalPlaces, _rowValues(4), DecimalPlaces, _rowValues(5), DecimalPlaces, _rowValues(6), DecimalPlaces, _header)
             If ReportSettings.PageLayout.CurrentPage = ReportSettings.PageLayout.PageLimit Or _rowIndex = _modelResults.Rob.iter Then
                 _linesOnPage = 0
                 ReportPrinter.InsertPageBreakIfNeeded(_header)

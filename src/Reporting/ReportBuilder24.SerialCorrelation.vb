@@ -54,8 +54,8 @@ Partial Friend NotInheritable Class ReportBuilder24
         ReportPrinter.WriteSectionTitle(StringTable.GetString(1164581), 0, _header)
 
         ReportPrinter.ApplyTabStops(Ruler1, _header)
-        ReportPrinter.Invoke("", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, _header)
-        ReportPrinter.Invoke(StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, _header)
+        ReportPrinter.WriteRow("", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, _header)
+        ReportPrinter.WriteRow(StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, _header)
 
 
         ReportPrinter.ApplyFormatting(_header, 0, 0)
@@ -63,7 +63,7 @@ Partial Friend NotInheritable Class ReportBuilder24
         ' Each row holds three lags in columns spaced 8 apart, so 8 rows cover lags 1 to 24. For
         ' example, row 3 shows lags 3, 11 and 19.
         For _rowIndex = 1 To 8
-            ReportPrinter.Invoke(_rowIndex, DecimalPlaces, ValueFormatter.FormatValue(_modelResults.Mat.SerialCorr(_rowIndex), _modelResults.Fmt(2)), DecimalPlaces, _rowIndex + 8, DecimalPlaces, ValueFormatter.FormatValue(_modelResults.Mat.SerialCorr(_rowIndex + 8), _modelResults.Fmt(2)), DecimalPlaces, _rowIndex + 16, DecimalPlaces, ValueFormatter.FormatValue(_modelResults.Mat.SerialCorr(_rowIndex + 16), _modelResults.Fmt(2)), DecimalPlaces, _header)
+            ReportPrinter.WriteRow(_rowIndex, DecimalPlaces, ValueFormatter.FormatValue(_modelResults.Mat.SerialCorr(_rowIndex), _modelResults.Fmt(2)), DecimalPlaces, _rowIndex + 8, DecimalPlaces, ValueFormatter.FormatValue(_modelResults.Mat.SerialCorr(_rowIndex + 8), _modelResults.Fmt(2)), DecimalPlaces, _rowIndex + 16, DecimalPlaces, ValueFormatter.FormatValue(_modelResults.Mat.SerialCorr(_rowIndex + 16), _modelResults.Fmt(2)), DecimalPlaces, _header)
         Next _rowIndex
         ' SerialCorrelationCutoff stays as the limit when no non-missing residuals exist, so the square root of
         ' zero is never divided into.

@@ -90,11 +90,11 @@ Partial Friend NotInheritable Class ReportBuilder24
                             ReportPrinter.SetRulerSixTabStops(Shading, 7, 0.5, 1.75, 3, 4.25, 5.5, 6.75, 7, 0, 1, 1, 1, 1, 1, 1)
                             Call ReportPrinter.ApplyTabStops(Shading, _header)
                             ReportPrinter.ApplyFormatting(_header, 1, 0)
-                            ' The three Invoke calls stack into one title per column; the
+                            ' The three WriteRow calls stack into one title per column; the
                             ' confidence level prefixes the lower and upper limit headings.
-                            ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, _modelResults.ConfLevelStr & StringTable.GetString(912599), 0, _modelResults.ConfLevelStr & StringTable.GetString(912614), 0, _header)
-                            ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, StringTable.GetString(906141), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, _header)
-                            ReportPrinter.Invoke(StringTable.GetString(553675), 0, _modelResults.Mdl.VLab(_modelResults.YPos), 0, _modelResults.Mdl.VLab(_modelResults.YPos), 0, StringTable.GetString(568862), 0, StringTable.GetString(797841), 0, StringTable.GetString(797841), 0, _header)
+                            ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, _modelResults.ConfLevelStr & StringTable.GetString(912599), 0, _modelResults.ConfLevelStr & StringTable.GetString(912614), 0, _header)
+                            ReportPrinter.WriteRow("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, StringTable.GetString(906141), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, _header)
+                            ReportPrinter.WriteRow(StringTable.GetString(553675), 0, _modelResults.Mdl.VLab(_modelResults.YPos), 0, _modelResults.Mdl.VLab(_modelResults.YPos), 0, StringTable.GetString(568862), 0, StringTable.GetString(797841), 0, StringTable.GetString(797841), 0, _header)
                             ReportPrinter.ApplyFormatting(_header, 0, 0)
                         End If
                         _linesOnPage = _linesOnPage + 1
@@ -106,7 +106,7 @@ Partial Friend NotInheritable Class ReportBuilder24
                         _rowValues(4) = ValueFormatter.FormatValue(_currentObs.Pred.MeanLimits.SE, _modelResults.Fmt(11))
                         _rowValues(5) = ValueFormatter.FormatValue(_currentObs.Pred.MeanLimits.Lower, _modelResults.Fmt(14))
                         _rowValues(6) = ValueFormatter.FormatValue(_currentObs.Pred.MeanLimits.Upper, _modelResults.Fmt(14))
-                        ReportPrinter.Invoke(_rowValues(1), DecimalPlaces, _rowValues(2), DecimalPlaces, _rowValues(3), DecimalPlaces, _rowValues(4), DecimalPlaces, _rowValues(5), DecimalPlaces, _rowValues(6), DecimalPlaces, _header)
+                        ReportPrinter.WriteRow(_rowValues(1), DecimalPlaces, _rowValues(2), DecimalPlaces, _rowValues(3), DecimalPlaces, _rowValues(4), DecimalPlaces, _rowValues(5), DecimalPlaces, _rowValues(6), DecimalPlaces, _header)
                     End If
                 Case 2
                     ' Same layout as table 1, filled from PredLimits instead of MeanLimits.
@@ -123,9 +123,9 @@ Partial Friend NotInheritable Class ReportBuilder24
                             ReportPrinter.SetRulerSixTabStops(Shading1, 7, 0.5, 1.75, 3, 4.25, 5.5, 6.75, 7, 0, 1, 1, 1, 1, 1, 1)
                             Call ReportPrinter.ApplyTabStops(Shading1, _header)
                             ReportPrinter.ApplyFormatting(_header, 1, 0)
-                            ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, _modelResults.ConfLevelStr & StringTable.GetString(912599), 0, _modelResults.ConfLevelStr & StringTable.GetString(912614), 0, _header)
-                            ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, StringTable.GetString(906141), 0, StringTable.GetString(906158), 0, StringTable.GetString(906158), 0, _header)
-                            ReportPrinter.Invoke(StringTable.GetString(553675), 0, _modelResults.Mdl.VLab(_modelResults.YPos), 0, _modelResults.Mdl.VLab(_modelResults.YPos), 0, StringTable.GetString(568862), 0, StringTable.GetString(863793), 0, StringTable.GetString(863793), 0, _header)
+                            ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, _modelResults.ConfLevelStr & StringTable.GetString(912599), 0, _modelResults.ConfLevelStr & StringTable.GetString(912614), 0, _header)
+                            ReportPrinter.WriteRow("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, StringTable.GetString(906141), 0, StringTable.GetString(906158), 0, StringTable.GetString(906158), 0, _header)
+                            ReportPrinter.WriteRow(StringTable.GetString(553675), 0, _modelResults.Mdl.VLab(_modelResults.YPos), 0, _modelResults.Mdl.VLab(_modelResults.YPos), 0, StringTable.GetString(568862), 0, StringTable.GetString(863793), 0, StringTable.GetString(863793), 0, _header)
                             ReportPrinter.ApplyFormatting(_header, 0, 0)
                         End If
                         _linesOnPage = _linesOnPage + 1
@@ -135,7 +135,7 @@ Partial Friend NotInheritable Class ReportBuilder24
                         _rowValues(4) = ValueFormatter.FormatValue(_currentObs.Pred.PredLimits.SE, _modelResults.Fmt(11))
                         _rowValues(5) = ValueFormatter.FormatValue(_currentObs.Pred.PredLimits.Lower, _modelResults.Fmt(14))
                         _rowValues(6) = ValueFormatter.FormatValue(_currentObs.Pred.PredLimits.Upper, _modelResults.Fmt(14))
-                        ReportPrinter.Invoke(_rowValues(1), DecimalPlaces, _rowValues(2), DecimalPlaces, _rowValues(3), DecimalPlaces, _rowValues(4), DecimalPlaces, _rowValues(5), DecimalPlaces, _rowValues(6), DecimalPlaces, _header)
+                        ReportPrinter.WriteRow(_rowValues(1), DecimalPlaces, _rowValues(2), DecimalPlaces, _rowValues(3), DecimalPlaces, _rowValues(4), DecimalPlaces, _rowValues(5), DecimalPlaces, _rowValues(6), DecimalPlaces, _header)
                     End If
                 Case 3
                     If (_modelResults.AllRows >= 1) Or (_currentObs.PredictedValue = -1.7E+308) Then
@@ -150,9 +150,9 @@ Partial Friend NotInheritable Class ReportBuilder24
                             ReportPrinter.SetRulerSixTabStops(Shading2, 7, 0.5, 1.75, 3, 4.25, 5.5, 6.75, 7, 0, 1, 1, 1, 1, 1, 1)
                             Call ReportPrinter.ApplyTabStops(Shading2, _header)
                             ReportPrinter.ApplyFormatting(_header, 1, 0)
-                            ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, StringTable.GetString(100909), 0, StringTable.GetString(841802), 0, _header)
-                            ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, "", 0, StringTable.GetString(804509), 0, StringTable.GetString(906181), 0, _header)
-                            ReportPrinter.Invoke(StringTable.GetString(553675), 0, _modelResults.Mdl.VLab(_modelResults.YPos), 0, _modelResults.Mdl.VLab(_modelResults.YPos), 0, StringTable.GetString(57007), 0, StringTable.GetString(340974), 0, StringTable.GetString(906196), 0, _header)
+                            ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, StringTable.GetString(100909), 0, StringTable.GetString(841802), 0, _header)
+                            ReportPrinter.WriteRow("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, "", 0, StringTable.GetString(804509), 0, StringTable.GetString(906181), 0, _header)
+                            ReportPrinter.WriteRow(StringTable.GetString(553675), 0, _modelResults.Mdl.VLab(_modelResults.YPos), 0, _modelResults.Mdl.VLab(_modelResults.YPos), 0, StringTable.GetString(57007), 0, StringTable.GetString(340974), 0, StringTable.GetString(906196), 0, _header)
                             ReportPrinter.ApplyFormatting(_header, 0, 0)
                         End If
                         _linesOnPage = _linesOnPage + 1
@@ -171,7 +171,7 @@ Partial Friend NotInheritable Class ReportBuilder24
                             _rowValues(5) = System.Math.Abs(_currentObs.Pred.Residual / _currentObs.PredictedValue) * 100
                             _rowValues(5) = ValueFormatter.FormatValue(_rowValues(5), _modelResults.Fmt(7))
                         End If
-                        ReportPrinter.Invoke(_rowValues(1), DecimalPlaces, _rowValues(2), DecimalPlaces, _rowValues(3), DecimalPlaces, _rowValues(4), DecimalPlaces, _rowValues(5), DecimalPlaces, _rowValues(6), DecimalPlaces, _header)
+                        ReportPrinter.WriteRow(_rowValues(1), DecimalPlaces, _rowValues(2), DecimalPlaces, _rowValues(3), DecimalPlaces, _rowValues(4), DecimalPlaces, _rowValues(5), DecimalPlaces, _rowValues(6), DecimalPlaces, _header)
                     End If
                 Case 4
                     ' And binds tighter than Or: with AllRows 0 a row prints only when |RStudent|
@@ -193,7 +193,7 @@ Partial Friend NotInheritable Class ReportBuilder24
                             Call ReportPrinter.ApplyTabStops(Shading3, _header)
                             ReportPrinter.ApplyFormatting(_header, 1, 0)
                             ' This table has seven columns, so WriteCells and WriteRow are used
-                            ' instead of the six-column Invoke.
+                            ' instead of the six-column WriteRow.
                             ReportPrinter.WriteCells("", 0, StringTable.GetString(827985), 0, "", 0, StringTable.GetString(863917), 0, _header)
                             ReportPrinter.WriteRow(StringTable.GetString(553675), 0, StringTable.GetString(57007), 0, StringTable.GetString(644936), 0, StringTable.GetString(863924), 0, StringTable.GetString(645038), 0, StringTable.GetString(649221), 0, StringTable.GetString(644980), 0, _header)
                             ReportPrinter.ApplyFormatting(_header, 0, 0)

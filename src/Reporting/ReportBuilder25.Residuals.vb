@@ -17,10 +17,10 @@ Partial Friend NotInheritable Class ReportBuilder25
 
 		ReportPrinter.WriteSectionTitle(StringTable.GetString(1081523), 0, _cell)
 
-		ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(844446), 0, "", 0, StringTable.GetString(804509), 0, _cell)
+		ReportPrinter.WriteRow("", 0, StringTable.GetString(804620), 0, StringTable.GetString(844446), 0, "", 0, StringTable.GetString(804509), 0, _cell)
 
 		' The selected section's column label fills two cells of this label row.
-		ReportPrinter.Invoke(StringTable.GetString(340278), 0, ReportSettings.Columns(_selectedSection), 0, ReportSettings.Columns(_selectedSection), 0, StringTable.GetString(824648), 0, StringTable.GetString(340974), 0, _cell)
+		ReportPrinter.WriteRow(StringTable.GetString(340278), 0, ReportSettings.Columns(_selectedSection), 0, ReportSettings.Columns(_selectedSection), 0, StringTable.GetString(824648), 0, StringTable.GetString(340974), 0, _cell)
 
 		ReportPrinter.ApplyFormatting(_cell, 0, 0)
 
@@ -33,7 +33,7 @@ Partial Friend NotInheritable Class ReportBuilder25
 		Next
 
 		' The heading row is passed the same _showTotals flag per column as the value rows.
-		ReportPrinter.Invoke(StringTable.GetString(1081570), 0, _rowValues(0), _showTotals, _rowValues(1), _showTotals, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _cell)
+		ReportPrinter.WriteRow(StringTable.GetString(1081570), 0, _rowValues(0), _showTotals, _rowValues(1), _showTotals, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _cell)
 
 		' In the first eleven value rows, the first two parameters use the numeric format and the
 		' last two use the fixed format.
@@ -41,7 +41,7 @@ Partial Friend NotInheritable Class ReportBuilder25
 		_rowValues(1) = ValueFormatter.FormatValue(_parameters(1).Value1, _formatNumeric)
 		_rowValues(2) = ValueFormatter.FormatValue(_parameters(2).Value1, _formatFixed)
 		_rowValues(3) = ValueFormatter.FormatValue(_parameters(3).Value1, _formatFixed)
-		ReportPrinter.Invoke(StringTable.GetString(204463), 0, _rowValues(0), _showTotals, _rowValues(1), _showTotals, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _cell)
+		ReportPrinter.WriteRow(StringTable.GetString(204463), 0, _rowValues(0), _showTotals, _rowValues(1), _showTotals, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _cell)
 
 		' Blank lines split the value rows into groups of one, five, five and two rows, followed
 		' by the ratio rows.
@@ -51,31 +51,31 @@ Partial Friend NotInheritable Class ReportBuilder25
 		_rowValues(1) = ValueFormatter.FormatValue(_parameters(1).Value2, _formatNumeric)
 		_rowValues(2) = ValueFormatter.FormatValue(_parameters(2).Value2, _formatFixed)
 		_rowValues(3) = ValueFormatter.FormatValue(_parameters(3).Value2, _formatFixed)
-		ReportPrinter.Invoke(StringTable.GetString(81888), 0, _rowValues(0), _showTotals, _rowValues(1), _showTotals, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _cell)
+		ReportPrinter.WriteRow(StringTable.GetString(81888), 0, _rowValues(0), _showTotals, _rowValues(1), _showTotals, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _cell)
 
 		_rowValues(0) = ValueFormatter.FormatValue(_parameters(0).Value3, _formatNumeric)
 		_rowValues(1) = ValueFormatter.FormatValue(_parameters(1).Value3, _formatNumeric)
 		_rowValues(2) = ValueFormatter.FormatValue(_parameters(2).Value3, _formatFixed)
 		_rowValues(3) = ValueFormatter.FormatValue(_parameters(3).Value3, _formatFixed)
-		ReportPrinter.Invoke(StringTable.GetString(1079410), 0, _rowValues(0), _showTotals, _rowValues(1), _showTotals, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _cell)
+		ReportPrinter.WriteRow(StringTable.GetString(1079410), 0, _rowValues(0), _showTotals, _rowValues(1), _showTotals, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _cell)
 
 		_rowValues(0) = ValueFormatter.FormatValue(_parameters(0).Value4, _formatNumeric)
 		_rowValues(1) = ValueFormatter.FormatValue(_parameters(1).Value4, _formatNumeric)
 		_rowValues(2) = ValueFormatter.FormatValue(_parameters(2).Value4, _formatFixed)
 		_rowValues(3) = ValueFormatter.FormatValue(_parameters(3).Value4, _formatFixed)
-		ReportPrinter.Invoke(StringTable.GetString(11433), 0, _rowValues(0), _showTotals, _rowValues(1), _showTotals, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _cell)
+		ReportPrinter.WriteRow(StringTable.GetString(11433), 0, _rowValues(0), _showTotals, _rowValues(1), _showTotals, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _cell)
 
 		_rowValues(0) = ValueFormatter.FormatValue(_parameters(0).Value5, _formatNumeric)
 		_rowValues(1) = ValueFormatter.FormatValue(_parameters(1).Value5, _formatNumeric)
 		_rowValues(2) = ValueFormatter.FormatValue(_parameters(2).Value5, _formatFixed)
 		_rowValues(3) = ValueFormatter.FormatValue(_parameters(3).Value5, _formatFixed)
-		ReportPrinter.Invoke(StringTable.GetString(1079439), 0, _rowValues(0), _showTotals, _rowValues(1), _showTotals, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _cell)
+		ReportPrinter.WriteRow(StringTable.GetString(1079439), 0, _rowValues(0), _showTotals, _rowValues(1), _showTotals, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _cell)
 
 		_rowValues(0) = ValueFormatter.FormatValue(_parameters(0).Value6, _formatNumeric)
 		_rowValues(1) = ValueFormatter.FormatValue(_parameters(1).Value6, _formatNumeric)
 		_rowValues(2) = ValueFormatter.FormatValue(_parameters(2).Value6, _formatFixed)
 		_rowValues(3) = ValueFormatter.FormatValue(_parameters(3).Value6, _formatFixed)
-		ReportPrinter.Invoke(StringTable.GetString(81903), 0, _rowValues(0), _showTotals, _rowValues(1), _showTotals, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _cell)
+		ReportPrinter.WriteRow(StringTable.GetString(81903), 0, _rowValues(0), _showTotals, _rowValues(1), _showTotals, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _cell)
 
 		ReportPrinter.WriteBlankLine(_cell)
 
@@ -83,31 +83,31 @@ Partial Friend NotInheritable Class ReportBuilder25
 		_rowValues(1) = ValueFormatter.FormatValue(_parameters(1).Value7, _formatNumeric)
 		_rowValues(2) = ValueFormatter.FormatValue(_parameters(2).Value7, _formatFixed)
 		_rowValues(3) = ValueFormatter.FormatValue(_parameters(3).Value7, _formatFixed)
-		ReportPrinter.Invoke(StringTable.GetString(373436), 0, _rowValues(0), _showTotals, _rowValues(1), _showTotals, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _cell)
+		ReportPrinter.WriteRow(StringTable.GetString(373436), 0, _rowValues(0), _showTotals, _rowValues(1), _showTotals, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _cell)
 
 		_rowValues(0) = ValueFormatter.FormatValue(_parameters(0).Value8, _formatNumeric)
 		_rowValues(1) = ValueFormatter.FormatValue(_parameters(1).Value8, _formatNumeric)
 		_rowValues(2) = ValueFormatter.FormatValue(_parameters(2).Value8, _formatFixed)
 		_rowValues(3) = ValueFormatter.FormatValue(_parameters(3).Value8, _formatFixed)
-		ReportPrinter.Invoke(StringTable.GetString(1079468), 0, _rowValues(0), _showTotals, _rowValues(1), _showTotals, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _cell)
+		ReportPrinter.WriteRow(StringTable.GetString(1079468), 0, _rowValues(0), _showTotals, _rowValues(1), _showTotals, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _cell)
 
 		_rowValues(0) = ValueFormatter.FormatValue(_parameters(0).Value9, _formatNumeric)
 		_rowValues(1) = ValueFormatter.FormatValue(_parameters(1).Value9, _formatNumeric)
 		_rowValues(2) = ValueFormatter.FormatValue(_parameters(2).Value9, _formatFixed)
 		_rowValues(3) = ValueFormatter.FormatValue(_parameters(3).Value9, _formatFixed)
-		ReportPrinter.Invoke(StringTable.GetString(463147), 0, _rowValues(0), _showTotals, _rowValues(1), _showTotals, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _cell)
+		ReportPrinter.WriteRow(StringTable.GetString(463147), 0, _rowValues(0), _showTotals, _rowValues(1), _showTotals, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _cell)
 
 		_rowValues(0) = ValueFormatter.FormatValue(_parameters(0).Value10, _formatNumeric)
 		_rowValues(1) = ValueFormatter.FormatValue(_parameters(1).Value10, _formatNumeric)
 		_rowValues(2) = ValueFormatter.FormatValue(_parameters(2).Value10, _formatFixed)
 		_rowValues(3) = ValueFormatter.FormatValue(_parameters(3).Value10, _formatFixed)
-		ReportPrinter.Invoke(StringTable.GetString(1079491), 0, _rowValues(0), _showTotals, _rowValues(1), _showTotals, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _cell)
+		ReportPrinter.WriteRow(StringTable.GetString(1079491), 0, _rowValues(0), _showTotals, _rowValues(1), _showTotals, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _cell)
 
 		_rowValues(0) = ValueFormatter.FormatValue(_parameters(0).Value11, _formatNumeric)
 		_rowValues(1) = ValueFormatter.FormatValue(_parameters(1).Value11, _formatNumeric)
 		_rowValues(2) = ValueFormatter.FormatValue(_parameters(2).Value11, _formatFixed)
 		_rowValues(3) = ValueFormatter.FormatValue(_parameters(3).Value11, _formatFixed)
-		ReportPrinter.Invoke(StringTable.GetString(1079520), 0, _rowValues(0), _showTotals, _rowValues(1), _showTotals, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _cell)
+		ReportPrinter.WriteRow(StringTable.GetString(1079520), 0, _rowValues(0), _showTotals, _rowValues(1), _showTotals, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _cell)
 
 		ReportPrinter.WriteBlankLine(_cell)
 
@@ -116,13 +116,13 @@ Partial Friend NotInheritable Class ReportBuilder25
 		_rowValues(1) = ValueFormatter.FormatValue(_parameters(1).Value12, _formatFixed)
 		_rowValues(2) = ValueFormatter.FormatValue(_parameters(2).Value12, _formatFixed)
 		_rowValues(3) = ValueFormatter.FormatValue(_parameters(3).Value12, _formatFixed)
-		ReportPrinter.Invoke(StringTable.GetString(1079565), 0, _rowValues(0), _showTotals, _rowValues(1), _showTotals, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _cell)
+		ReportPrinter.WriteRow(StringTable.GetString(1079565), 0, _rowValues(0), _showTotals, _rowValues(1), _showTotals, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _cell)
 
 		_rowValues(0) = ValueFormatter.FormatValue(_parameters(0).Value13, _formatFixed)
 		_rowValues(1) = ValueFormatter.FormatValue(_parameters(1).Value13, _formatFixed)
 		_rowValues(2) = ValueFormatter.FormatValue(_parameters(2).Value13, _formatFixed)
 		_rowValues(3) = ValueFormatter.FormatValue(_parameters(3).Value13, _formatFixed)
-		ReportPrinter.Invoke(StringTable.GetString(1079614), 0, _rowValues(0), _showTotals, _rowValues(1), _showTotals, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _cell)
+		ReportPrinter.WriteRow(StringTable.GetString(1079614), 0, _rowValues(0), _showTotals, _rowValues(1), _showTotals, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _cell)
 
 		' A zero Value1 on the first parameter prints 0 as the ratio instead of dividing by zero.
 		If _parameters(0).Value1 <> 0 Then

@@ -76,14 +76,14 @@ Partial Friend NotInheritable Class ReportBuilder25
                                                   ReportSettings.Columns(_selectedSection), 0, _cell)
                 Else
 
-                    Call ReportPrinter.Invoke(StringTable.GetString(553675), 0,
+                    Call ReportPrinter.WriteRow(StringTable.GetString(553675), 0,
                                               StringTable.GetString(804620), 0,
                                               StringTable.GetString(568862), 0,
                                               StringTable.GetString(1078352), 0,
                                               StringTable.GetString(1078385), 0,
                                               StringTable.GetString(804509), 0, _cell)
 
-                    Call ReportPrinter.Invoke(StringTable.GetString(808514), 0,
+                    Call ReportPrinter.WriteRow(StringTable.GetString(808514), 0,
                                               ReportSettings.Columns(_selectedSection), 0,
                                               ReportSettings.Columns(_selectedSection), 0,
                                               StringTable.GetString(1078418), 0,
@@ -149,7 +149,7 @@ Partial Friend NotInheritable Class ReportBuilder25
 
                 If _showDeviation = 1 Then
 
-                    Call ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _rowValues(4), _showTotals, _rowValues(5), _showTotals, _rowValues(6), _showTotals, _cell)
+                    Call ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _rowValues(4), _showTotals, _rowValues(5), _showTotals, _rowValues(6), _showTotals, _cell)
                     If ReportSettings.PageLayout.CurrentPage = ReportSettings.PageLayout.PageLimit Then
                         ReportSettings.PageLayout.CurrentPage = 1
                         _sectionOpen = 0

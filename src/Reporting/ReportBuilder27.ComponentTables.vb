@@ -42,7 +42,7 @@ Namespace Reporting
                         Call ReportPrinter.ApplyFormatting(Header, 1, 1)
                         Call ReportPrinter.WriteSectionTitle(ReportTexts(21) & StringTable.GetString(50054) & _projectName & StringTable.GetString(1743) & ReportTexts(42) & StringTable.GetString(50054) & CStr(_columnIndex - 1), 0, Header)
                         Call ReportPrinter.ApplyTabStops(_rulers(3), Header)
-                        Call ReportPrinter.Invoke(ReportTexts(23), 0, ReportTexts(24), 0, ReportTexts(25), 0, ReportTexts(26), 0, ReportTexts(22), 0, ReportTexts(27), 0, ReportTexts(28), 0, ReportTexts(29), 0, ReportTexts(30), 0, Header)
+                        Call ReportPrinter.WriteRow(ReportTexts(23), 0, ReportTexts(24), 0, ReportTexts(25), 0, ReportTexts(26), 0, ReportTexts(22), 0, ReportTexts(27), 0, ReportTexts(28), 0, ReportTexts(29), 0, ReportTexts(30), 0, Header)
                         Call ReportPrinter.ApplyFormatting(Header, 0, 0)
                     End If
 
@@ -97,7 +97,7 @@ Namespace Reporting
                     _cachedValues(8) = ValueFormatter.FormatValue(_formattedTotal, StringTable.GetString(907501))
                     _cachedValues(9) = ValueFormatter.FormatValue(_cellMean * _cellValue * _cellValue, StringTable.GetString(892374))
 
-                    Call ReportPrinter.Invoke(_cachedValues(1), 0, _cachedValues(2), OrientationMode, _cachedValues(3), OrientationMode, _cachedValues(4), OrientationMode, _cachedValues(5), OrientationMode, _cachedValues(6), OrientationMode, _cachedValues(7), OrientationMode, _cachedValues(8), OrientationMode, _cachedValues(9), OrientationMode, Header)
+                    Call ReportPrinter.WriteRow(_cachedValues(1), 0, _cachedValues(2), OrientationMode, _cachedValues(3), OrientationMode, _cachedValues(4), OrientationMode, _cachedValues(5), OrientationMode, _cachedValues(6), OrientationMode, _cachedValues(7), OrientationMode, _cachedValues(8), OrientationMode, _cachedValues(9), OrientationMode, Header)
 
                     If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit Then
                         _capacityValue = 0
@@ -136,7 +136,7 @@ Namespace Reporting
                     Call ReportPrinter.WriteSectionTitle(ReportTexts(2), 0, Header)
                     Call ReportPrinter.ApplyTabStops(_rulers(9), Header)
                     Call ReportPrinter.WriteCells(ReportTexts(22), 0, "", 0, ReportTexts(5), 0, ReportTexts(6), 0, Header)
-                    Call ReportPrinter.Invoke(ReportTexts(54), 0, ReportTexts(4), 0, ReportTexts(7), 0, ReportTexts(7), 0, ReportTexts(9), 0, Header)
+                    Call ReportPrinter.WriteRow(ReportTexts(54), 0, ReportTexts(4), 0, ReportTexts(7), 0, ReportTexts(7), 0, ReportTexts(9), 0, Header)
                     Call ReportPrinter.ApplyFormatting(Header, 0, 0)
                 End If
 
@@ -158,7 +158,7 @@ Namespace Reporting
                     _configPath = StringTable.GetString(233995)
                 End If
 
-                Call ReportPrinter.Invoke(_rowLabel, 0, ValueFormatter.FormatValue(Counts(_rowIndex), StringTable.GetString(892374)), OrientationMode, ValueFormatter.FormatValue(_percentOfTotal, StringTable.GetString(894086)), OrientationMode, ValueFormatter.FormatValue(_cumulativePercent, StringTable.GetString(894086)), OrientationMode, _configPath, 0, Header)
+                Call ReportPrinter.WriteRow(_rowLabel, 0, ValueFormatter.FormatValue(Counts(_rowIndex), StringTable.GetString(892374)), OrientationMode, ValueFormatter.FormatValue(_percentOfTotal, StringTable.GetString(894086)), OrientationMode, ValueFormatter.FormatValue(_cumulativePercent, StringTable.GetString(894086)), OrientationMode, _configPath, 0, Header)
 
                 ' A page break is made after every PageLimit rows, but never after the last row,
                 ' so the total line stays with the table. Resetting _cellCount makes the next row

@@ -75,7 +75,7 @@ Partial Friend NotInheritable Class ReportBuilder5
         WriteRow(StringTable.GetString(799228), 0, StringTable.GetString(797856), 0, StringTable.GetString(830514), 0, StringTable.GetString(799939), 0, StringTable.GetString(800021), 0, StringTable.GetString(799438), 0, StringTable.GetString(817308), 0, _header)
         ApplyFormatting(_header, 0, 0)
 
-        If _model.Mdl.NoInt = 0 Then Invoke(StringTable.GetString(387269), 0, 1 - _model.Mdl.NoInt, _sectionNumber, "", 0, ValueFormatter.FormatValue(_model.SSMean, _model.Fmt(6)), _sectionNumber, ValueFormatter.FormatValue(_model.SSMean, _model.Fmt(6)), _sectionNumber, _header)
+        If _model.Mdl.NoInt = 0 Then WriteRow(StringTable.GetString(387269), 0, 1 - _model.Mdl.NoInt, _sectionNumber, "", 0, ValueFormatter.FormatValue(_model.SSMean, _model.Fmt(6)), _sectionNumber, ValueFormatter.FormatValue(_model.SSMean, _model.Fmt(6)), _sectionNumber, _header)
 
         ' -1.7E+308 marks "no value". Power keeps this marker when there is no F-ratio or no error
         ' degrees of freedom.
@@ -198,7 +198,7 @@ Partial Friend NotInheritable Class ReportBuilder5
             _rowValues(3) = ""
         End If
 
-        Invoke(StringTable.GetString(340974), 0, _model.DFe, _sectionNumber, _rowValues(3), _sectionNumber, ValueFormatter.FormatValue(_model.SSError, _model.Fmt(6)), _sectionNumber, ValueFormatter.FormatValue(_model.MSError, _model.Fmt(6)), _sectionNumber, _header)
+        WriteRow(StringTable.GetString(340974), 0, _model.DFe, _sectionNumber, _rowValues(3), _sectionNumber, ValueFormatter.FormatValue(_model.SSError, _model.Fmt(6)), _sectionNumber, ValueFormatter.FormatValue(_model.MSError, _model.Fmt(6)), _sectionNumber, _header)
 
         If _model.Mdl.NoInt = 0 Then
             _rowValues(3) = StringTable.GetString(851282)
@@ -207,7 +207,7 @@ Partial Friend NotInheritable Class ReportBuilder5
         End If
 
         ' Total df is N - 1 with an intercept and N without one, e.g. 20 cases give 19 or 20.
-        Invoke(_rowValues(3), 0, _model.N + _model.Mdl.NoInt - 1, _sectionNumber, "", _sectionNumber, ValueFormatter.FormatValue(_model.SSTotal, _model.Fmt(6)), _sectionNumber, ValueFormatter.FormatValue(_model.MSTotal, _model.Fmt(6)), _sectionNumber, _header)
+        WriteRow(_rowValues(3), 0, _model.N + _model.Mdl.NoInt - 1, _sectionNumber, "", _sectionNumber, ValueFormatter.FormatValue(_model.SSTotal, _model.Fmt(6)), _sectionNumber, ValueFormatter.FormatValue(_model.MSTotal, _model.Fmt(6)), _sectionNumber, _header)
 
         WriteSectionBreaks(_header)
 

@@ -27,7 +27,7 @@ Partial Friend NotInheritable Class ReportBuilder5
 		_rowValues = New Object(8) {}
 		' The intercept row appears only when the model has an intercept, so its df is always 1.
 		If _model.Mdl.NoInt = 0 Then
-            ReportPrinter.Invoke(StringTable.GetString(387269), 0, 1 - _model.Mdl.NoInt, _sectionNumber, "", 0, ValueFormatter.FormatValue(_model.SSMean, _model.Fmt(6)), _sectionNumber, ValueFormatter.FormatValue(_model.SSMean, _model.Fmt(6)), _sectionNumber, _header)
+            ReportPrinter.WriteRow(StringTable.GetString(387269), 0, 1 - _model.Mdl.NoInt, _sectionNumber, "", 0, ValueFormatter.FormatValue(_model.SSMean, _model.Fmt(6)), _sectionNumber, ValueFormatter.FormatValue(_model.SSMean, _model.Fmt(6)), _sectionNumber, _header)
 		End If
 		' -1.7E+308 marks the power as not computed; it stays so when the F-ratio is itself that
 		' marker or the error degrees of freedom are not positive.
@@ -60,14 +60,14 @@ Partial Friend NotInheritable Class ReportBuilder5
 		Else
 			_rowValues(3) = ""
         End If
-        ReportPrinter.Invoke(StringTable.GetString(340974), 0, _model.DFe, _sectionNumber, _rowValues(3), _sectionNumber, ValueFormatter.FormatValue(_model.SSError, _model.Fmt(6)), _sectionNumber, ValueFormatter.FormatValue(_model.MSError, _model.Fmt(6)), _sectionNumber, _header)
+        ReportPrinter.WriteRow(StringTable.GetString(340974), 0, _model.DFe, _sectionNumber, _rowValues(3), _sectionNumber, ValueFormatter.FormatValue(_model.SSError, _model.Fmt(6)), _sectionNumber, ValueFormatter.FormatValue(_model.MSError, _model.Fmt(6)), _sectionNumber, _header)
 		If _model.Mdl.NoInt = 0 Then
 			_rowValues(3) = StringTable.GetString(851282)
 		Else
 			_rowValues(3) = StringTable.GetString(553682)
         End If
         ' Total df is N - 1 with an intercept and N without one, e.g. N = 20 gives 19 or 20.
-        ReportPrinter.Invoke(_rowValues(3), 0, _model.N + _model.Mdl.NoInt - 1, _sectionNumber, "", _sectionNumber, ValueFormatter.FormatValue(_model.SSTotal, _model.Fmt(6)), _sectionNumber, ValueFormatter.FormatValue(_model.MSTotal, _model.Fmt(6)), _sectionNumber, _header)
+        ReportPrinter.WriteRow(_rowValues(3), 0, _model.N + _model.Mdl.NoInt - 1, _sectionNumber, "", _sectionNumber, ValueFormatter.FormatValue(_model.SSTotal, _model.Fmt(6)), _sectionNumber, ValueFormatter.FormatValue(_model.MSTotal, _model.Fmt(6)), _sectionNumber, _header)
 		ReportPrinter.WriteSectionBreaks(_header)
 	End Sub
 

@@ -113,9 +113,9 @@ Namespace Reporting
                                 ReportPrinter.ApplyTabStops(ruler1, _header)
 
                                 ReportPrinter.ApplyFormatting(_header, 1, 0)
-                                ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, _model.ConfLevelStr & StringTable.GetString(912599), 0, _model.ConfLevelStr & StringTable.GetString(912614), 0, _header)
-                                ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(844446), 0, StringTable.GetString(906141), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, _header)
-                                ReportPrinter.Invoke(StringTable.GetString(553675), 0, _model.Mdl.VLab(_model.YPos), 0, _model.Mdl.VLab(_model.YPos), 0, StringTable.GetString(844446), 0, StringTable.GetString(797841), 0, StringTable.GetString(797841), 0, _header)
+                                ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, _model.ConfLevelStr & StringTable.GetString(912599), 0, _model.ConfLevelStr & StringTable.GetString(912614), 0, _header)
+                                ReportPrinter.WriteRow("", 0, StringTable.GetString(804620), 0, StringTable.GetString(844446), 0, StringTable.GetString(906141), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, _header)
+                                ReportPrinter.WriteRow(StringTable.GetString(553675), 0, _model.Mdl.VLab(_model.YPos), 0, _model.Mdl.VLab(_model.YPos), 0, StringTable.GetString(844446), 0, StringTable.GetString(797841), 0, StringTable.GetString(797841), 0, _header)
                                 ReportPrinter.ApplyFormatting(_header, 0, 0)
                             End If
 
@@ -132,7 +132,7 @@ Namespace Reporting
                             _rowValues(6) = ValueFormatter.FormatValue(_currentRow.Pred.MeanLimits.Upper, _model.Fmt(14))
 
                             'Print this line of the table.
-                            ReportPrinter.Invoke(_rowValues(1), _sectionNumber, _rowValues(2), _sectionNumber, _rowValues(3), _sectionNumber, _rowValues(4), _sectionNumber, _rowValues(5), _sectionNumber, _rowValues(6), _sectionNumber, _header)
+                            ReportPrinter.WriteRow(_rowValues(1), _sectionNumber, _rowValues(2), _sectionNumber, _rowValues(3), _sectionNumber, _rowValues(4), _sectionNumber, _rowValues(5), _sectionNumber, _rowValues(6), _sectionNumber, _header)
                         End If
                     Case 2
                         If (_model.AllRows >= 1) Or (_currentRow.ActualY = -1.7E+308) Then
@@ -154,9 +154,9 @@ Namespace Reporting
                                 ReportPrinter.ApplyTabStops(ruler2, _header)
 
                                 ReportPrinter.ApplyFormatting(_header, 1, 0)
-                                ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, _model.ConfLevelStr & StringTable.GetString(29085), 0, _model.ConfLevelStr & StringTable.GetString(29085), 0, _header)
-                                ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(844446), 0, StringTable.GetString(906141), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _header)
-                                ReportPrinter.Invoke(StringTable.GetString(553675), 0, _model.Mdl.VLab(_model.YPos), 0, _model.Mdl.VLab(_model.YPos), 0, StringTable.GetString(844446), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, _header)
+                                ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, _model.ConfLevelStr & StringTable.GetString(29085), 0, _model.ConfLevelStr & StringTable.GetString(29085), 0, _header)
+                                ReportPrinter.WriteRow("", 0, StringTable.GetString(804620), 0, StringTable.GetString(844446), 0, StringTable.GetString(906141), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _header)
+                                ReportPrinter.WriteRow(StringTable.GetString(553675), 0, _model.Mdl.VLab(_model.YPos), 0, _model.Mdl.VLab(_model.YPos), 0, StringTable.GetString(844446), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, _header)
                                 ReportPrinter.ApplyFormatting(_header, 0, 0)
                             End If
 
@@ -171,7 +171,7 @@ Namespace Reporting
                             _rowValues(6) = ValueFormatter.FormatValue(_currentRow.Pred.PredLimits.Upper, _model.Fmt(14))
 
                             'Print this line of the table.
-                            ReportPrinter.Invoke(_rowValues(1), _sectionNumber, _rowValues(2), _sectionNumber, _rowValues(3), _sectionNumber, _rowValues(4), _sectionNumber, _rowValues(5), _sectionNumber, _rowValues(6), _sectionNumber, _header)
+                            ReportPrinter.WriteRow(_rowValues(1), _sectionNumber, _rowValues(2), _sectionNumber, _rowValues(3), _sectionNumber, _rowValues(4), _sectionNumber, _rowValues(5), _sectionNumber, _rowValues(6), _sectionNumber, _header)
                         End If
                     Case 3
                         If (_model.AllRows >= 1) Or (_currentRow.ActualY = -1.7E+308) Then
@@ -192,9 +192,9 @@ Namespace Reporting
                                 ReportPrinter.ApplyTabStops(ruler3, _header)
 
                                 ReportPrinter.ApplyFormatting(_header, 1, 0)
-                                ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, StringTable.GetString(100909), 0, _header)
-                                ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(844446), 0, "", 0, StringTable.GetString(804509), 0, _header)
-                                ReportPrinter.Invoke(StringTable.GetString(553675), 0, _model.Mdl.VLab(_model.YPos), 0, _model.Mdl.VLab(_model.YPos), 0, StringTable.GetString(57007), 0, StringTable.GetString(340974), 0, _header)
+                                ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, StringTable.GetString(100909), 0, _header)
+                                ReportPrinter.WriteRow("", 0, StringTable.GetString(804620), 0, StringTable.GetString(844446), 0, "", 0, StringTable.GetString(804509), 0, _header)
+                                ReportPrinter.WriteRow(StringTable.GetString(553675), 0, _model.Mdl.VLab(_model.YPos), 0, _model.Mdl.VLab(_model.YPos), 0, StringTable.GetString(57007), 0, StringTable.GetString(340974), 0, _header)
                                 ReportPrinter.ApplyFormatting(_header, 0, 0)
                             End If
 
@@ -222,7 +222,7 @@ Namespace Reporting
                             End If
 
                             'Print this line of the table.
-                            ReportPrinter.Invoke(_rowValues(1), _sectionNumber, _rowValues(2), _sectionNumber, _rowValues(3), _sectionNumber, _rowValues(4), _sectionNumber, _rowValues(5), _sectionNumber, _header)
+                            ReportPrinter.WriteRow(_rowValues(1), _sectionNumber, _rowValues(2), _sectionNumber, _rowValues(3), _sectionNumber, _rowValues(4), _sectionNumber, _rowValues(5), _sectionNumber, _header)
                         End If
                     Case 4
                         ' And binds tighter than Or here. So when AllRows is 0, a row is listed

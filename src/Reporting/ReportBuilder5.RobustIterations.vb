@@ -35,7 +35,7 @@ Namespace Reporting
                     ReportPrinter.WriteSectionTitle(StringTable.GetString(1165183), 0, _header)
                     ReportPrinter.ApplyTabStops(ruler, _header)
                     ReportPrinter.WriteCells(StringTable.GetString(841897), 0, StringTable.GetString(841908), 0, StringTable.GetString(1165246), 0, _header)
-                    ReportPrinter.Invoke(StringTable.GetString(808514), 0, StringTable.GetString(1165410), 0, StringTable.GetString(1165433), 0, StringTable.GetString(1165442), 0, StringTable.GetString(1165451), 0, StringTable.GetString(1165460), 0, _header)
+                    ReportPrinter.WriteRow(StringTable.GetString(808514), 0, StringTable.GetString(1165410), 0, StringTable.GetString(1165433), 0, StringTable.GetString(1165442), 0, StringTable.GetString(1165451), 0, StringTable.GetString(1165460), 0, _header)
                     ReportPrinter.ApplyFormatting(_header, 0, 0)
                 End If
                 _linesOnPage += 1
@@ -48,7 +48,7 @@ Namespace Reporting
                 _rowValues(4) = ValueFormatter.FormatValue(_model.Rob.R50(_rowIndex), _model.Fmt(14))
                 _rowValues(5) = ValueFormatter.FormatValue(_model.Rob.R75(_rowIndex), _model.Fmt(14))
                 _rowValues(6) = ValueFormatter.FormatValue(_model.Rob.R100(_rowIndex), _model.Fmt(14))
-                ReportPrinter.Invoke(_rowValues(1), _sectionNumber, _rowValues(2), _sectionNumber, _rowValues(3), _sectionNumber, _rowValues(4), _sectionNumber, _rowValues(5), _sectionNumber, _rowValues(6), _sectionNumber, _header)
+                ReportPrinter.WriteRow(_rowValues(1), _sectionNumber, _rowValues(2), _sectionNumber, _rowValues(3), _sectionNumber, _rowValues(4), _sectionNumber, _rowValues(5), _sectionNumber, _rowValues(6), _sectionNumber, _header)
                 If ReportSettings.PageLayout.CurrentPage = ReportSettings.PageLayout.PageLimit Or _rowIndex = _model.Rob.iter Then
                     _linesOnPage = 0
                     ReportPrinter.InsertPageBreakIfNeeded(_header)
@@ -95,7 +95,7 @@ Namespace Reporting
                     Next
                     ReportPrinter.WriteCells("", 0, StringTable.GetString(1247236), 0, _header)
                     ReportPrinter.WriteCells(StringTable.GetString(1168057), 0, StringTable.GetString(1247259), 0, _header)
-                    ReportPrinter.Invoke(StringTable.GetString(808574), 0, StringTable.GetString(821958), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _header)
+                    ReportPrinter.WriteRow(StringTable.GetString(808574), 0, StringTable.GetString(821958), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _header)
                     ReportPrinter.ApplyFormatting(_header, 0, 0)
                 End If
                 _linesOnPage += 1
@@ -105,7 +105,7 @@ Namespace Reporting
                 For k = 1 To Math.Min(4, _model.NAX + intercept)
                     _rowValues(k + 2) = ValueFormatter.FormatValue(_model.Rob.Beta(_rowIndex, _model.i(k) - 1 + _model.Mdl.NoInt), _model.Fmt(1))
                 Next
-                ReportPrinter.Invoke(_rowValues(1), _sectionNumber, _rowValues(2), _sectionNumber, _rowValues(3), _sectionNumber, _rowValues(4), _sectionNumber, _rowValues(5), _sectionNumber, _rowValues(6), _sectionNumber, _header)
+                ReportPrinter.WriteRow(_rowValues(1), _sectionNumber, _rowValues(2), _sectionNumber, _rowValues(3), _sectionNumber, _rowValues(4), _sectionNumber, _rowValues(5), _sectionNumber, _rowValues(6), _sectionNumber, _header)
                 If ReportSettings.PageLayout.CurrentPage = ReportSettings.PageLayout.PageLimit Then
                     _linesOnPage = 0
                     ReportPrinter.InsertPageBreakIfNeeded(_header)
@@ -151,10 +151,10 @@ Namespace Reporting
                     ReportPrinter.WriteBlankLine(_header)
                     ' The two limit headings include the confidence level, so they match the t
                     ' value used for the limits.
-                    ReportPrinter.Invoke("", 0, StringTable.GetString(201726), 0, StringTable.GetString(128886), 0, StringTable.GetString(416322) & _model.ConfLevelStr & StringTable.GetString(29085), 0, StringTable.GetString(416393) & _model.ConfLevelStr & StringTable.GetString(29085), 0, "", 0, _header)
+                    ReportPrinter.WriteRow("", 0, StringTable.GetString(201726), 0, StringTable.GetString(128886), 0, StringTable.GetString(416322) & _model.ConfLevelStr & StringTable.GetString(29085), 0, StringTable.GetString(416393) & _model.ConfLevelStr & StringTable.GetString(29085), 0, "", 0, _header)
                     ReportPrinter.ApplyFormatting(_header, 1, 1)
-                    ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(340974), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, "", 0, _header)
-                    ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(899406), 0, StringTable.GetString(899415), 0, StringTable.GetString(899615), 0, StringTable.GetString(899615), 0, "", 0, _header)
+                    ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(340974), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, "", 0, _header)
+                    ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(899406), 0, StringTable.GetString(899415), 0, StringTable.GetString(899615), 0, StringTable.GetString(899615), 0, "", 0, _header)
                     ReportPrinter.ApplyFormatting(_header, 0, 0)
                 End If
                 _linesOnPage += 1

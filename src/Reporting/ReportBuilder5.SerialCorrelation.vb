@@ -63,14 +63,14 @@ Partial Friend NotInheritable Class ReportBuilder5
         ReportPrinter.ApplyTabStops(JR, _header)
         ' The header cells repeat three times to match the three lag/value column pairs written
         ' below.
-        ReportPrinter.Invoke("", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, _header)
-        ReportPrinter.Invoke(StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, _header)
+        ReportPrinter.WriteRow("", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, _header)
+        ReportPrinter.WriteRow(StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, _header)
         ReportPrinter.ApplyFormatting(_header, 0, 0)
 
         ' Each row prints three lag/value pairs, so row 1 shows lags 1, 9 and 17 and row 8 shows
         ' lags 8, 16 and 24; SerialCorr must hold entries up to index 24.
         For _rowIndex = 1 To 8
-            ReportPrinter.Invoke(_rowIndex, _sectionNumber, ValueFormatter.FormatValue(_model.Mat.SerialCorr(_rowIndex), _model.Fmt(2)), _sectionNumber, _rowIndex + 8, _sectionNumber, ValueFormatter.FormatValue(_model.Mat.SerialCorr(_rowIndex + 8), _model.Fmt(2)), _sectionNumber, _rowIndex + 16, _sectionNumber, ValueFormatter.FormatValue(_model.Mat.SerialCorr(_rowIndex + 16), _model.Fmt(2)), _sectionNumber, _header)
+            ReportPrinter.WriteRow(_rowIndex, _sectionNumber, ValueFormatter.FormatValue(_model.Mat.SerialCorr(_rowIndex), _model.Fmt(2)), _sectionNumber, _rowIndex + 8, _sectionNumber, ValueFormatter.FormatValue(_model.Mat.SerialCorr(_rowIndex + 8), _model.Fmt(2)), _sectionNumber, _rowIndex + 16, _sectionNumber, ValueFormatter.FormatValue(_model.Mat.SerialCorr(_rowIndex + 16), _model.Fmt(2)), _sectionNumber, _header)
         Next _rowIndex
 
 

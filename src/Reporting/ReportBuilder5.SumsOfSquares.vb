@@ -49,15 +49,15 @@ Partial Friend NotInheritable Class ReportBuilder5
           ReportPrinter.ApplyFormatting(_header, 1, 1)
           ReportPrinter.WriteSectionTitle(StringTable.GetString(1163431), 0, _header)
           ReportPrinter.ApplyTabStops(FieldsV, _header)
-          ReportPrinter.Invoke(StringTable.GetString(1163450), 0, StringTable.GetString(340985), 0, _
+          ReportPrinter.WriteRow(StringTable.GetString(1163450), 0, StringTable.GetString(340985), 0, _
            StringTable.GetString(1163477), 0, StringTable.GetString(50054), 0, "", 0, "", 0, _header)
-          ReportPrinter.Invoke(StringTable.GetString(1163450), 0, StringTable.GetString(1163500), 0, _
+          ReportPrinter.WriteRow(StringTable.GetString(1163450), 0, StringTable.GetString(1163500), 0, _
            StringTable.GetString(1163523), 0, StringTable.GetString(1163550), 0, StringTable.GetString(650404), 0, StringTable.GetString(1163573), 0, _header)
-          ReportPrinter.Invoke(StringTable.GetString(1163450), 0, StringTable.GetString(1163594), 0, _
+          ReportPrinter.WriteRow(StringTable.GetString(1163450), 0, StringTable.GetString(1163594), 0, _
            StringTable.GetString(863256), 0, StringTable.GetString(1163617), 0, StringTable.GetString(1163638), 0, StringTable.GetString(1163659), 0, _header)
-          ReportPrinter.Invoke(StringTable.GetString(1163682), 0, StringTable.GetString(1163709), 0, _
+          ReportPrinter.WriteRow(StringTable.GetString(1163682), 0, StringTable.GetString(1163709), 0, _
            StringTable.GetString(1163730), 0, StringTable.GetString(1163749), 0, StringTable.GetString(1163762), 0, StringTable.GetString(1163777), 0, _header)
-          ReportPrinter.Invoke(StringTable.GetString(1163792), 0, StringTable.GetString(1163819), 0, _
+          ReportPrinter.WriteRow(StringTable.GetString(1163792), 0, StringTable.GetString(1163819), 0, _
            StringTable.GetString(1163842), 0, StringTable.GetString(830514), 0, StringTable.GetString(831695), 0, StringTable.GetString(1163853), 0, _header)
           ReportPrinter.ApplyFormatting(_header, 0, 0)
         End If
@@ -137,11 +137,11 @@ Partial Friend NotInheritable Class ReportBuilder5
              ReportPrinter.WriteSectionTitle(StringTable.GetString(865367), 0, _header)
             ReportPrinter.WriteBlankLine(_header)
             ReportPrinter.ApplyTabStops(FieldsV, _header)
-            ReportPrinter.Invoke("", 0, StringTable.GetString(821234), 0, StringTable.GetString(821283), 0, _
+            ReportPrinter.WriteRow("", 0, StringTable.GetString(821234), 0, StringTable.GetString(821283), 0, _
                 StringTable.GetString(329283), 0, "", 0, "", 0, _header)
-            ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(799926), 0, StringTable.GetString(799926), 0, _
+            ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(799926), 0, StringTable.GetString(799926), 0, _
                 StringTable.GetString(799926), 0, StringTable.GetString(733815), 0, StringTable.GetString(803284), 0, _header)
-            ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(799939), 0, StringTable.GetString(799939), 0, _
+            ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(799939), 0, StringTable.GetString(799939), 0, _
                 StringTable.GetString(799939), 0, StringTable.GetString(201047), 0, StringTable.GetString(201047), 0, _header)
             ReportPrinter.ApplyFormatting(_header, 0, 0)
            End If

@@ -28,7 +28,7 @@ Namespace Reporting
                 _rowValues(4) = ValueFormatter.FormatValue(_regressionModel.Rob.R50(_termIndex), _regressionModel.FmtY)
                 _rowValues(5) = ValueFormatter.FormatValue(_regressionModel.Rob.R75(_termIndex), _regressionModel.FmtY)
                 _rowValues(6) = ValueFormatter.FormatValue(_regressionModel.Rob.R100(_termIndex), _regressionModel.FmtY)
-                Call ReportPrinter.Invoke(_rowValues(1), _defaultIndex, _rowValues(2), _defaultIndex, _rowValues(3), _defaultIndex, _rowValues(4), _defaultIndex, _rowValues(5), _defaultIndex, _rowValues(6), _defaultIndex, _header)
+                Call ReportPrinter.WriteRow(_rowValues(1), _defaultIndex, _rowValues(2), _defaultIndex, _rowValues(3), _defaultIndex, _rowValues(4), _defaultIndex, _rowValues(5), _defaultIndex, _rowValues(6), _defaultIndex, _header)
 
                 'If page is full then send current page & head a new
 
@@ -84,7 +84,7 @@ Namespace Reporting
                         _rowValues(_columnIndex + 2) = ValueFormatter.FormatValue(_regressionModel.Rob.Beta(_termIndex, _labelOffset - 1 + _regressionModel.Mdl.NoInt), _regressionModel.FmtBeta)
                     End If
                 Next _columnIndex
-                Call ReportPrinter.Invoke(_rowValues(1), _defaultIndex, _rowValues(2), _defaultIndex, _rowValues(3), _defaultIndex, _rowValues(4), _defaultIndex, _rowValues(5), _defaultIndex, _rowValues(6), _defaultIndex, _header)
+                Call ReportPrinter.WriteRow(_rowValues(1), _defaultIndex, _rowValues(2), _defaultIndex, _rowValues(3), _defaultIndex, _rowValues(4), _defaultIndex, _rowValues(5), _defaultIndex, _rowValues(6), _defaultIndex, _header)
                 'If page is full then send current page & head a new
 
                 If ReportSettings.PageLayout.CurrentPage = ReportSettings.PageLayout.PageLimit Or _termIndex = _regressionModel.Rob.iter Then

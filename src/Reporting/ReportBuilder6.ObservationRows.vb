@@ -86,7 +86,7 @@ Friend NotInheritable Partial Class ReportBuilder6
                         _rowValues(4) = ValueFormatter.FormatValue(_currentObservation.Pred.MeanLimits.SE, _regressionModel.FmtY)
                         _rowValues(5) = ValueFormatter.FormatValue(_currentObservation.Pred.MeanLimits.Lower, _regressionModel.FmtY)
                         _rowValues(6) = ValueFormatter.FormatValue(_currentObservation.Pred.MeanLimits.Upper, _regressionModel.FmtY)
-                        ReportPrinter.Invoke(_rowValues(1), _defaultIndex, _rowValues(2), _defaultIndex, _rowValues(3), _defaultIndex, _rowValues(4), _defaultIndex, _rowValues(5), _defaultIndex, _rowValues(6), _defaultIndex, _header)
+                        ReportPrinter.WriteRow(_rowValues(1), _defaultIndex, _rowValues(2), _defaultIndex, _rowValues(3), _defaultIndex, _rowValues(4), _defaultIndex, _rowValues(5), _defaultIndex, _rowValues(6), _defaultIndex, _header)
                     End If
                 Case 2
                     If _regressionModel.AllRows = 1 Or _currentObservation.ActualY = -1.7E+308 Then
@@ -100,7 +100,7 @@ Friend NotInheritable Partial Class ReportBuilder6
                         _rowValues(4) = ValueFormatter.FormatValue(_currentObservation.Pred.PredLimits.SE, _regressionModel.FmtY)
                         _rowValues(5) = ValueFormatter.FormatValue(_currentObservation.Pred.PredLimits.Lower, _regressionModel.FmtY)
                         _rowValues(6) = ValueFormatter.FormatValue(_currentObservation.Pred.PredLimits.Upper, _regressionModel.FmtY)
-                        ReportPrinter.Invoke(_rowValues(1), _defaultIndex, _rowValues(2), _defaultIndex, _rowValues(3), _defaultIndex, _rowValues(4), _defaultIndex, _rowValues(5), _defaultIndex, _rowValues(6), _defaultIndex, _header)
+                        ReportPrinter.WriteRow(_rowValues(1), _defaultIndex, _rowValues(2), _defaultIndex, _rowValues(3), _defaultIndex, _rowValues(4), _defaultIndex, _rowValues(5), _defaultIndex, _rowValues(6), _defaultIndex, _header)
                     End If
                 Case 3
                     If _regressionModel.AllRows = 1 Or _currentObservation.ActualY = -1.7E+308 Then
@@ -122,7 +122,7 @@ Friend NotInheritable Partial Class ReportBuilder6
                             _rowValues(5) = Math.Abs(_currentObservation.Pred.Residual / _currentObservation.ActualY) * 100
                             _rowValues(5) = ValueFormatter.FormatValue(_rowValues(5), _regressionModel.FmtT)
                         End If
-                        ReportPrinter.Invoke(_rowValues(1), _defaultIndex, _rowValues(2), _defaultIndex, _rowValues(3), _defaultIndex, _rowValues(4), _defaultIndex, _rowValues(5), _defaultIndex, _rowValues(6), _defaultIndex, _header)
+                        ReportPrinter.WriteRow(_rowValues(1), _defaultIndex, _rowValues(2), _defaultIndex, _rowValues(3), _defaultIndex, _rowValues(4), _defaultIndex, _rowValues(5), _defaultIndex, _rowValues(6), _defaultIndex, _header)
                     End If
                 Case 4 ' Studentized Deleted Residual
                     ' And binds tighter than Or, so this reads AllRows = 1 Or (|DelStudRes| > 2
@@ -159,7 +159,7 @@ Friend NotInheritable Partial Class ReportBuilder6
                             _rowValues(5) = Math.Abs(_currentObservation.Pred.Residual / _currentObservation.ActualY) * 100
                             _rowValues(5) = ValueFormatter.FormatValue(_rowValues(5), _regressionModel.FmtT)
                         End If
-                        ReportPrinter.Invoke(_rowValues(1), _defaultIndex, _rowValues(2), _defaultIndex, _rowValues(3), _defaultIndex, _rowValues(4), _defaultIndex, _rowValues(5), _defaultIndex, _rowValues(6), _defaultIndex, _header)
+                        ReportPrinter.WriteRow(_rowValues(1), _defaultIndex, _rowValues(2), _defaultIndex, _rowValues(3), _defaultIndex, _rowValues(4), _defaultIndex, _rowValues(5), _defaultIndex, _rowValues(6), _defaultIndex, _header)
                     End If
             End Select
 

@@ -22,7 +22,7 @@ Namespace Reporting
 
             ' The mean row appears only for a model with an intercept (NoInt = 0), with 1 df.
             If _regressionModel.Mdl.NoInt = 0 Then
-                ReportPrinter.Invoke(StringTable.GetString(387269), 0,
+                ReportPrinter.WriteRow(StringTable.GetString(387269), 0,
                     1 - _regressionModel.Mdl.NoInt, _defaultIndex,
                     "", 0,
                     ValueFormatter.FormatValue(_regressionModel.SSMean, _regressionModel.FmtMS), _defaultIndex,
@@ -72,7 +72,7 @@ Namespace Reporting
                 _rowValues(3) = ""
             End If
 
-            ReportPrinter.Invoke(StringTable.GetString(340974), 0,
+            ReportPrinter.WriteRow(StringTable.GetString(340974), 0,
                 _regressionModel.DFe, _defaultIndex,
                 _rowValues(3), _defaultIndex,
                 ValueFormatter.FormatValue(_regressionModel.SSError, _regressionModel.FmtMS), _defaultIndex,
@@ -87,7 +87,7 @@ Namespace Reporting
             End If
 
             ' Total df is N - 1 with an intercept and N without, e.g. N = 20 gives 19 or 20.
-            ReportPrinter.Invoke(_rowValues(3), 0,
+            ReportPrinter.WriteRow(_rowValues(3), 0,
                 _regressionModel.N + _regressionModel.Mdl.NoInt - 1, _defaultIndex,
                 ValueFormatter.FormatValue(1, _regressionModel.FmtCorr), _defaultIndex,
                 ValueFormatter.FormatValue(_regressionModel.SSTotal, _regressionModel.FmtMS), _defaultIndex,

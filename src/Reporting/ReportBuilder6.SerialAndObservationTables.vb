@@ -14,7 +14,7 @@ Partial Friend NotInheritable Class ReportBuilder6
         ' Each of the 8 rows carries three lags side by side: k, k+8 and k+16, so lags 1 to 24 are
         ' printed.
         For _termIndex = 1 To 8
-            ReportPrinter.Invoke(_termIndex, _defaultIndex, ValueFormatter.FormatValue(_regressionModel.Mat.SerialCorr(_termIndex), _regressionModel.FmtCorr), _defaultIndex, _termIndex + 8, _defaultIndex, ValueFormatter.FormatValue(_regressionModel.Mat.SerialCorr(_termIndex + 8), _regressionModel.FmtCorr), _defaultIndex, _termIndex + 16, _defaultIndex, ValueFormatter.FormatValue(_regressionModel.Mat.SerialCorr(_termIndex + 16), _regressionModel.FmtCorr), _defaultIndex, _header)
+            ReportPrinter.WriteRow(_termIndex, _defaultIndex, ValueFormatter.FormatValue(_regressionModel.Mat.SerialCorr(_termIndex), _regressionModel.FmtCorr), _defaultIndex, _termIndex + 8, _defaultIndex, ValueFormatter.FormatValue(_regressionModel.Mat.SerialCorr(_termIndex + 8), _regressionModel.FmtCorr), _defaultIndex, _termIndex + 16, _defaultIndex, ValueFormatter.FormatValue(_regressionModel.Mat.SerialCorr(_termIndex + 16), _regressionModel.FmtCorr), _defaultIndex, _header)
         Next
         _residualNote = ReportSettings.SerialCorrelationCutoff
         ' The cutoff is 2/sqrt(n) over non-missing residuals, e.g. n = 100 gives 0.2. With no

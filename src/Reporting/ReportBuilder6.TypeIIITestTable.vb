@@ -22,7 +22,7 @@ Namespace Reporting
 
             'WRITE MEAN LINE OF THE MATRIX TEST TABLE
             If _regressionModel.Mdl.NoInt = 0 Then
-                ReportPrinter.Invoke(StringTable.GetString(387269), 0, 1 - _regressionModel.Mdl.NoInt, _defaultIndex, "", 0, ValueFormatter.FormatValue(_regressionModel.SSMean, _regressionModel.FmtMS), _defaultIndex, ValueFormatter.FormatValue(_regressionModel.SSMean, _regressionModel.FmtMS), _defaultIndex, _header)
+                ReportPrinter.WriteRow(StringTable.GetString(387269), 0, 1 - _regressionModel.Mdl.NoInt, _defaultIndex, "", 0, ValueFormatter.FormatValue(_regressionModel.SSMean, _regressionModel.FmtMS), _defaultIndex, ValueFormatter.FormatValue(_regressionModel.SSMean, _regressionModel.FmtMS), _defaultIndex, _header)
             End If
 
             'WRITE THE MODEL LINE OF THE MATRIX TEST TABLE
@@ -118,7 +118,7 @@ Namespace Reporting
             Else
                 _rowValues(3) = ""
             End If
-            ReportPrinter.Invoke(StringTable.GetString(340974), 0, _regressionModel.DFe, _defaultIndex, _rowValues(3), _defaultIndex, ValueFormatter.FormatValue(_regressionModel.SSError, _regressionModel.FmtMS), _defaultIndex, ValueFormatter.FormatValue(_regressionModel.MSError, _regressionModel.FmtMS), _defaultIndex, _header)
+            ReportPrinter.WriteRow(StringTable.GetString(340974), 0, _regressionModel.DFe, _defaultIndex, _rowValues(3), _defaultIndex, ValueFormatter.FormatValue(_regressionModel.SSError, _regressionModel.FmtMS), _defaultIndex, ValueFormatter.FormatValue(_regressionModel.MSError, _regressionModel.FmtMS), _defaultIndex, _header)
 
             'WRITE BOTTOM LINE (Total) OF THE MATRIX TEST TABLE
             If _regressionModel.Mdl.NoInt = 0 Then
@@ -128,7 +128,7 @@ Namespace Reporting
             End If
             ' Total df is N - 1 with an intercept and N without one. For example, N = 20 gives 19
             ' or 20.
-            ReportPrinter.Invoke(_rowValues(3), 0, _regressionModel.N + _regressionModel.Mdl.NoInt - 1, _defaultIndex, ValueFormatter.FormatValue(1, _regressionModel.FmtCorr), _defaultIndex, ValueFormatter.FormatValue(_regressionModel.SSTotal, _regressionModel.FmtMS), _defaultIndex, ValueFormatter.FormatValue(_regressionModel.MSTotal, _regressionModel.FmtMS), _defaultIndex, _header)
+            ReportPrinter.WriteRow(_rowValues(3), 0, _regressionModel.N + _regressionModel.Mdl.NoInt - 1, _defaultIndex, ValueFormatter.FormatValue(1, _regressionModel.FmtCorr), _defaultIndex, ValueFormatter.FormatValue(_regressionModel.SSTotal, _regressionModel.FmtMS), _defaultIndex, ValueFormatter.FormatValue(_regressionModel.MSTotal, _regressionModel.FmtMS), _defaultIndex, _header)
 
             ReportPrinter.WriteBlankLine(_header)
         End Sub

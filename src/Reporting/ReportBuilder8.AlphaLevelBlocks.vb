@@ -157,7 +157,7 @@ Partial Friend NotInheritable Class ReportBuilder8
       Call ReportPrinter.WriteBlankLine(_document)
       Call ReportPrinter.ApplyTabStops(_rulers(15), _document)
       Call ReportPrinter.WriteCells(StringTable.GetString(929116), 0, StringTable.GetString(929187), 0, StringTable.GetString(929212), 0, StringTable.GetString(929305), 0, _document)
-      Call ReportPrinter.Invoke(StringTable.GetString(796405), 0, StringTable.GetString(811864), 0, StringTable.GetString(929338), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _document)
+      Call ReportPrinter.WriteRow(StringTable.GetString(796405), 0, StringTable.GetString(811864), 0, StringTable.GetString(929338), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _document)
       Call ReportPrinter.ApplyFormatting(_document, 0, 0)
    End Sub
 #End Region

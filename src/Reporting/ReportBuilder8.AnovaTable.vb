@@ -55,7 +55,7 @@ Partial Friend NotInheritable Class ReportBuilder8
         If _regression.PureErrorDF > 0 Then
             ' Lack-of-fit degrees of freedom are the error df minus the pure-error df. For
             ' example, 18 - 10 = 8.
-            ReportPrinter.Invoke(CStr(StringTable.GetString(953658)), 0, CStr(_regression.df - _regression.PureErrorDF), _regression.Dbl, ValueFormatter.FormatValue(_regression.LOFSS, _regression.FmtSS), _regression.Dbl, ValueFormatter.FormatValue(_regression.LOFMS, _regression.FmtSS), _regression.Dbl, ValueFormatter.FormatValue(_regression.PureErrorF, _regression.FmtT), _regression.Dbl, ValueFormatter.FormatValue(_regression.PureErrorPr, _regression.FmtPr), _regression.Dbl, _document)
+            ReportPrinter.WriteRow(CStr(StringTable.GetString(953658)), 0, CStr(_regression.df - _regression.PureErrorDF), _regression.Dbl, ValueFormatter.FormatValue(_regression.LOFSS, _regression.FmtSS), _regression.Dbl, ValueFormatter.FormatValue(_regression.LOFMS, _regression.FmtSS), _regression.Dbl, ValueFormatter.FormatValue(_regression.PureErrorF, _regression.FmtT), _regression.Dbl, ValueFormatter.FormatValue(_regression.PureErrorPr, _regression.FmtPr), _regression.Dbl, _document)
             ReportPrinter.WriteCells(CStr(StringTable.GetString(953687)), 0, CStr(_regression.PureErrorDF), _regression.Dbl, ValueFormatter.FormatValue(_regression.PureErrorSS, _regression.FmtSS), _regression.Dbl, ValueFormatter.FormatValue(_regression.PureErrorMS, _regression.FmtSS), _regression.Dbl, _document)
         End If
         'Total Sum of Squares (SST) information

@@ -60,7 +60,7 @@ Partial Friend NotInheritable Class ReportBuilder8
 
             ReportPrinter.ApplyTabStops(_rulers(19), _document)
 
-            ReportPrinter.Invoke(StringTable.GetString(201047), 0, StringTable.GetString(623777), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _document)
+            ReportPrinter.WriteRow(StringTable.GetString(201047), 0, StringTable.GetString(623777), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _document)
 
             ReportPrinter.ApplyFormatting(_document, 0, 0)
 
@@ -131,7 +131,7 @@ Partial Friend NotInheritable Class ReportBuilder8
 
         ' No ruler is applied after _rulers(19), so this row uses the same six columns as the last
         ' heading line.
-        ReportPrinter.Invoke(_rowValues2(1), 0, _rowValues2(2), 0, _rowValues2(3), 0, _rowValues2(4), 0, _rowValues2(5), 0, _rowValues2(6), 0, _document)
+        ReportPrinter.WriteRow(_rowValues2(1), 0, _rowValues2(2), 0, _rowValues2(3), 0, _rowValues2(4), 0, _rowValues2(5), 0, _rowValues2(6), 0, _document)
 
         ReportPrinter.WriteBlankLine(_document)
 

@@ -42,7 +42,7 @@ Namespace Reporting
                     Call ReportPrinter.ApplyFormatting(_document, 1, 1)
                     Call ReportPrinter.ApplyFormatting(_document, 1, 1)
                     Call ReportPrinter.ApplyTabStops(_rulers(29), _document)
-                    Call ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(201047), 0, "", 0, StringTable.GetString(957518), 0, _document)
+                    Call ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(201047), 0, "", 0, StringTable.GetString(957518), 0, _document)
                     Call ReportPrinter.ApplyTabStops(_rulers(27), _document)
                     Call ReportPrinter.WriteRow(StringTable.GetString(797597), 0, StringTable.GetString(803074), 0, "", 0, StringTable.GetString(364478), 0, StringTable.GetString(796544), 0, "", 0, "", 0, StringTable.GetString(796544), 0, _document)
                     Call ReportPrinter.WriteRow(StringTable.GetString(797620), 0, StringTable.GetString(201047), 0, StringTable.GetString(623777), 0, StringTable.GetString(817308), 0, StringTable.GetString(913744) + CStr(Offset) + StringTable.GetString(233983), 0, StringTable.GetString(797137), 0, StringTable.GetString(817308), 0, StringTable.GetString(913744) + CStr(Offset) + StringTable.GetString(233983), 0, _document)

@@ -36,16 +36,16 @@ Partial Friend NotInheritable Class ReportBuilder8
 			ReportPrinter.ApplyFormatting(_document, 1, 1)
 			ReportPrinter.WriteRow(StringTable.GetString(485599), 0, StringTable.GetString(5586), 0, StringTable.GetString(28070), 0, StringTable.GetString(20296), 0, StringTable.GetString(5586), 0, StringTable.GetString(28070), 0, "", 0, _document)
 			ReportPrinter.ApplyFormatting(_document, 0, 0)
-			ReportPrinter.Invoke(StringTable.GetString(5586), 0, ValueFormatter.FormatValue(_regression.XX(0, 0), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XX(0, 1), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XX(0, 2), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XXI(0, 0), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XXI(0, 1), _regression.FmtMat), _regression.Dbl, _document)
-			ReportPrinter.Invoke(StringTable.GetString(28070), 0, ValueFormatter.FormatValue(_regression.XX(1, 0), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XX(1, 1), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XX(1, 2), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XXI(1, 0), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XXI(1, 1), _regression.FmtMat), _regression.Dbl, _document)
+			ReportPrinter.WriteRow(StringTable.GetString(5586), 0, ValueFormatter.FormatValue(_regression.XX(0, 0), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XX(0, 1), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XX(0, 2), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XXI(0, 0), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XXI(0, 1), _regression.FmtMat), _regression.Dbl, _document)
+			ReportPrinter.WriteRow(StringTable.GetString(28070), 0, ValueFormatter.FormatValue(_regression.XX(1, 0), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XX(1, 1), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XX(1, 2), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XXI(1, 0), _regression.FmtMat), _regression.Dbl, ValueFormatter.FormatValue(_regression.XXI(1, 1), _regression.FmtMat), _regression.Dbl, _document)
 			' The last XX row fills only the third column, so the other cells are left blank to
 			' keep the columns aligned.
-			ReportPrinter.Invoke(StringTable.GetString(953510), 0, "", _regression.Dbl, "", _regression.Dbl, ValueFormatter.FormatValue(_regression.XX(2, 2), _regression.FmtMat), _regression.Dbl, "", _regression.Dbl, "", _regression.Dbl, _document)
+			ReportPrinter.WriteRow(StringTable.GetString(953510), 0, "", _regression.Dbl, "", _regression.Dbl, ValueFormatter.FormatValue(_regression.XX(2, 2), _regression.FmtMat), _regression.Dbl, "", _regression.Dbl, "", _regression.Dbl, _document)
 			' This is the determinant of the 2x2 block of XXI, worked out here and not read from
 			' the fitted model. For example, rows (2, 1) and (1, 3) give 2*3 - 1*1 = 5. It prints
 			' next to Det so the two can be compared.
 			_determinant = _regression.XXI(0, 0) * _regression.XXI(1, 1) - _regression.XXI(1, 0) * _regression.XXI(0, 1)
-			ReportPrinter.Invoke(StringTable.GetString(832979), 0, "", 0, ValueFormatter.FormatValue(_regression.Det, _regression.FmtMat), _regression.Dbl, "", 0, "", 0, ValueFormatter.FormatValue(_determinant, _regression.FmtMat), _regression.Dbl, _document)
+			ReportPrinter.WriteRow(StringTable.GetString(832979), 0, "", 0, ValueFormatter.FormatValue(_regression.Det, _regression.FmtMat), _regression.Dbl, "", 0, "", 0, ValueFormatter.FormatValue(_determinant, _regression.FmtMat), _regression.Dbl, _document)
 		Else
 			ReportPrinter.WriteCells("", 0, StringTable.GetString(953496), 0, StringTable.GetString(953503), 0, StringTable.GetString(649146), 0, _document)
 			ReportPrinter.ApplyFormatting(_document, 1, 1)

@@ -31,10 +31,10 @@ Namespace Reporting
                 ' Ruler 28 stays active for the result row written below, so the headings and the
                 ' values share the same tab stops.
                 ReportPrinter.ApplyTabStops(_rulers(28), _document)
-                ReportPrinter.Invoke(StringTable.GetString(797597), 0, StringTable.GetString(957390), 0, "", 0, "", 0, "", 0, StringTable.GetString(796544), 0, _document)
+                ReportPrinter.WriteRow(StringTable.GetString(797597), 0, StringTable.GetString(957390), 0, "", 0, "", 0, "", 0, StringTable.GetString(796544), 0, _document)
                 ' Offset is the significance level shown in the heading, and the same value is
                 ' used as the cut-off in the row.
-                ReportPrinter.Invoke(StringTable.GetString(797620), 0, StringTable.GetString(201047), 0, StringTable.GetString(623777), 0, StringTable.GetString(797137), 0, StringTable.GetString(817308), 0, StringTable.GetString(913744) & Offset & StringTable.GetString(233983), 0, _document)
+                ReportPrinter.WriteRow(StringTable.GetString(797620), 0, StringTable.GetString(201047), 0, StringTable.GetString(623777), 0, StringTable.GetString(797137), 0, StringTable.GetString(817308), 0, StringTable.GetString(913744) & Offset & StringTable.GetString(233983), 0, _document)
                 ReportPrinter.ApplyFormatting(_document, 0, 0)
             End If
 
@@ -71,7 +71,7 @@ Namespace Reporting
                     _rowValues2(6) = ""
                 End If
 
-                ReportPrinter.Invoke(_rowValues2(1), 0, _rowValues2(2), 0, _rowValues2(3), 0, _rowValues2(4), 0, _rowValues2(5), 0, _rowValues2(6), 0, _document)
+                ReportPrinter.WriteRow(_rowValues2(1), 0, _rowValues2(2), 0, _rowValues2(3), 0, _rowValues2(4), 0, _rowValues2(5), 0, _rowValues2(6), 0, _document)
             Else
                 ' The difference test compares the estimate with Amount, which also appears in the
                 ' row label and in the compact subtitle.
@@ -100,7 +100,7 @@ Namespace Reporting
                     _rowValues2(6) = ""
                 End If
 
-                ReportPrinter.Invoke(_rowValues2(1), 0, _rowValues2(2), 0, _rowValues2(3), 0, _rowValues2(4), 0, _rowValues2(5), 0, _rowValues2(6), 0, _document)
+                ReportPrinter.WriteRow(_rowValues2(1), 0, _rowValues2(2), 0, _rowValues2(3), 0, _rowValues2(4), 0, _rowValues2(5), 0, _rowValues2(6), 0, _document)
             End If
 
             ' Two blank lines separate this section from whatever is written next.

@@ -30,8 +30,8 @@ Partial Friend NotInheritable Class ReportBuilder8
 
         ReportPrinter.ApplyFormatting(_document, 1, 1)
 
-        ReportPrinter.Invoke("", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, _document)
-        ReportPrinter.Invoke(StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, _document)
+        ReportPrinter.WriteRow("", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, _document)
+        ReportPrinter.WriteRow(StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, _document)
 
         ReportPrinter.ApplyFormatting(_document, 0, 0)
 
@@ -71,7 +71,7 @@ Partial Friend NotInheritable Class ReportBuilder8
                 End If
             End If
 
-            ReportPrinter.Invoke(_rowIndex2, _regression.Dbl, _rowValues2(1), _regression.Dbl, _rowIndex2 + 8, _regression.Dbl, _rowValues2(2), _regression.Dbl, _rowIndex2 + 16, _regression.Dbl, _rowValues2(3), _regression.Dbl, _document)
+            ReportPrinter.WriteRow(_rowIndex2, _regression.Dbl, _rowValues2(1), _regression.Dbl, _rowIndex2 + 8, _regression.Dbl, _rowValues2(2), _regression.Dbl, _rowIndex2 + 16, _regression.Dbl, _rowValues2(3), _regression.Dbl, _document)
         Next _rowIndex2
 
         ReportPrinter.WriteBlankLine(_document)

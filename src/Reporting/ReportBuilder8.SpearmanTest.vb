@@ -43,8 +43,8 @@ Friend NotInheritable Partial Class ReportBuilder8
                 Call ReportPrinter.ApplyTabStops(_rulers(30), _document)
                 Call ReportPrinter.WriteCells("", 0, StringTable.GetString(957728), 0, _document)
                 Call ReportPrinter.ApplyTabStops(_rulers(28), _document)
-                Call ReportPrinter.Invoke(StringTable.GetString(797597), 0, StringTable.GetString(956296), 0, "", 0, "", 0, "", 0, StringTable.GetString(796544), 0, _document)
-                Call ReportPrinter.Invoke(StringTable.GetString(797620), 0, StringTable.GetString(201047), 0, StringTable.GetString(623777), 0, StringTable.GetString(797137), 0, StringTable.GetString(817308), 0, StringTable.GetString(913744) & CStr(Offset) & StringTable.GetString(233983), 0, _document)
+                Call ReportPrinter.WriteRow(StringTable.GetString(797597), 0, StringTable.GetString(956296), 0, "", 0, "", 0, "", 0, StringTable.GetString(796544), 0, _document)
+                Call ReportPrinter.WriteRow(StringTable.GetString(797620), 0, StringTable.GetString(201047), 0, StringTable.GetString(623777), 0, StringTable.GetString(797137), 0, StringTable.GetString(817308), 0, StringTable.GetString(913744) & CStr(Offset) & StringTable.GetString(233983), 0, _document)
                 Call ReportPrinter.ApplyFormatting(_document, 0, 0)
             End If
         End If
@@ -111,7 +111,7 @@ Friend NotInheritable Partial Class ReportBuilder8
             Else
                 _rowValues2(6) = ""
             End If
-            Call ReportPrinter.Invoke(_rowValues2(1), 0, _rowValues2(2), 0, _rowValues2(3), 0, _rowValues2(4), 0, _rowValues2(5), 0, _rowValues2(6), 0, _document)
+            Call ReportPrinter.WriteRow(_rowValues2(1), 0, _rowValues2(2), 0, _rowValues2(3), 0, _rowValues2(4), 0, _rowValues2(5), 0, _rowValues2(6), 0, _document)
         End If
 
         ' Two blank lines separate this section from whatever is written next.

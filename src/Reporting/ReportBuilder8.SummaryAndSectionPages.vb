@@ -93,9 +93,9 @@ Namespace Reporting
             Call ReportPrinter.ApplyTabStops(_rulers(25), _document) 'Copy Info To Section Ruler
 
             ' No subtitles
-            Call ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, "", 0, "", 0, _document)
+            Call ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, "", 0, "", 0, _document)
             ' Labels
-            Call ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(623777), 0, StringTable.GetString(204463), 0, StringTable.GetString(811639), 0, StringTable.GetString(81888), 0, StringTable.GetString(81903), 0, _document)
+            Call ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(623777), 0, StringTable.GetString(204463), 0, StringTable.GetString(811639), 0, StringTable.GetString(81888), 0, StringTable.GetString(81903), 0, _document)
             Call ReportPrinter.ApplyFormatting(_document, 0, 0)
 
             ' ReDim without Preserve clears the array. Index 0 stays unused, and slots 1 to 6 line
@@ -107,7 +107,7 @@ Namespace Reporting
             _rowValues2(4) = ValueFormatter.FormatValue(_regression.SDY, _regression.FmtY)
             _rowValues2(5) = ValueFormatter.FormatValue(_regression.Min(2), _regression.FmtY)
             _rowValues2(6) = ValueFormatter.FormatValue(_regression.Max(2), _regression.FmtY)
-            Call ReportPrinter.Invoke(_rowValues2(1), 0, _rowValues2(2), 0, _rowValues2(3), 0, _rowValues2(4), 0, _rowValues2(5), 0, _rowValues2(6), 0, _document)
+            Call ReportPrinter.WriteRow(_rowValues2(1), 0, _rowValues2(2), 0, _rowValues2(3), 0, _rowValues2(4), 0, _rowValues2(5), 0, _rowValues2(6), 0, _document)
             ' A fresh array keeps no value from the Yp row in the Xp row.
             ReDim _rowValues2(6)
             _rowValues2(1) = _regression.Collab(_regression.Xp)
@@ -118,7 +118,7 @@ Namespace Reporting
             _rowValues2(4) = ValueFormatter.FormatValue(_regression.SDX, _regression.FmtY)
             _rowValues2(5) = ValueFormatter.FormatValue(_regression.Min(1), _regression.FmtY)
             _rowValues2(6) = ValueFormatter.FormatValue(_regression.Max(1), _regression.FmtY)
-            Call ReportPrinter.Invoke(_rowValues2(1), 0, _rowValues2(2), 0, _rowValues2(3), 0, _rowValues2(4), 0, _rowValues2(5), 0, _rowValues2(6), 0, _document)
+            Call ReportPrinter.WriteRow(_rowValues2(1), 0, _rowValues2(2), 0, _rowValues2(3), 0, _rowValues2(4), 0, _rowValues2(5), 0, _rowValues2(6), 0, _document)
             Call ReportPrinter.WriteBlankLine(_document)
             Call ReportPrinter.WriteBlankLine(_document)
         End Sub

@@ -477,7 +477,7 @@ Partial Friend NotInheritable Class ReportBuilder8
                         _rowValues2(5) = ValueFormatter.FormatValue(_currentRow.YM.Upper, _regression.FmtY)
                         ' Five cells are passed here instead of seven because the X-value layouts
                         ' have no observed Y or row number.
-                        ReportPrinter.Invoke((_rowValues2(1)), _regression.Dbl, (_rowValues2(2)), _regression.Dbl, (_rowValues2(3)), _regression.Dbl, (_rowValues2(4)), _regression.Dbl, (_rowValues2(5)), _regression.Dbl, _document)
+                        ReportPrinter.WriteRow((_rowValues2(1)), _regression.Dbl, (_rowValues2(2)), _regression.Dbl, (_rowValues2(3)), _regression.Dbl, (_rowValues2(4)), _regression.Dbl, (_rowValues2(5)), _regression.Dbl, _document)
                     End If
                 Case 14
                     If _regression.AllRows = 1 Or _currentRow.YV = -1.7E+308 Then
@@ -488,7 +488,7 @@ Partial Friend NotInheritable Class ReportBuilder8
                         _rowValues2(3) = ValueFormatter.FormatValue(_currentRow.YP.StdError, _regression.FmtSE)
                         _rowValues2(4) = ValueFormatter.FormatValue(_currentRow.YP.Lower, _regression.FmtY)
                         _rowValues2(5) = ValueFormatter.FormatValue(_currentRow.YP.Upper, _regression.FmtY)
-                        ReportPrinter.Invoke((_rowValues2(1)), _regression.Dbl, (_rowValues2(2)), _regression.Dbl, (_rowValues2(3)), _regression.Dbl, (_rowValues2(4)), _regression.Dbl, (_rowValues2(5)), _regression.Dbl, _document)
+                        ReportPrinter.WriteRow((_rowValues2(1)), _regression.Dbl, (_rowValues2(2)), _regression.Dbl, (_rowValues2(3)), _regression.Dbl, (_rowValues2(4)), _regression.Dbl, (_rowValues2(5)), _regression.Dbl, _document)
                     End If
             End Select
             ' A Step of 0 makes the next written row first write the report heading again. Step is

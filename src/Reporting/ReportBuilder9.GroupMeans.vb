@@ -30,9 +30,9 @@ Partial Friend NotInheritable Class ReportBuilder9
                     ReportPrinter.WriteSectionTitle(StringTable.GetString(847101), 0, CurrentHeight)
                     ReportPrinter.AddSectionEntry(89, 12, Number74, SectionLists)
                     ReportPrinter.ApplyFormatting(CurrentHeight, 1, 0)
-                    ReportPrinter.Invoke(Labels06(20), 0, "", 0, Labels06(78), 0, Labels06(80), 0, "", 0, Labels06(28), 0, CurrentHeight)
+                    ReportPrinter.WriteRow(Labels06(20), 0, "", 0, Labels06(78), 0, Labels06(80), 0, "", 0, Labels06(28), 0, CurrentHeight)
                     ReportPrinter.ApplyFormatting(CurrentHeight, 1, 1)
-                    ReportPrinter.Invoke(Labels06(30), 0, Labels06(21), 0, Labels06(79), 0, Labels06(90), 0, Labels06(27), 0, Labels06(81), 0, CurrentHeight)
+                    ReportPrinter.WriteRow(Labels06(30), 0, Labels06(21), 0, Labels06(79), 0, Labels06(90), 0, Labels06(27), 0, Labels06(81), 0, CurrentHeight)
                     ReportPrinter.ApplyFormatting(CurrentHeight, 0, 0)
                 End If
                 ' A fresh array for each row leaves the mean, ratio and significance cells empty
@@ -105,7 +105,7 @@ Partial Friend NotInheritable Class ReportBuilder9
                     End If
                 End If
                 If Number118 <> 0 Then
-                    ReportPrinter.Invoke(Payloads01(1), 0, Payloads01(2), 0, Payloads01(3), Number95, Payloads01(4), Number95, Payloads01(5), Number95, Payloads01(6), Number95, CurrentHeight)
+                    ReportPrinter.WriteRow(Payloads01(1), 0, Payloads01(2), 0, Payloads01(3), Number95, Payloads01(4), Number95, Payloads01(5), Number95, Payloads01(6), Number95, CurrentHeight)
                 End If
             End If
         Next

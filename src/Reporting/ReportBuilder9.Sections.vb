@@ -127,10 +127,10 @@ Partial Friend NotInheritable Class ReportBuilder9
         CurrentHeight.FirstSectionTitle = 1
         ReportPrinter.WriteSectionTitle(Labels06(4), 0, CurrentHeight)
         ReportPrinter.AddSectionEntry(4, 4, Number74, SectionLists)
-        ReportPrinter.Invoke(Labels06(30), 0, StringTable.GetString(416322) & CStr(100 * (1 - Real30)) & StringTable.GetString(29085), 0, StringTable.GetString(670495), 0, StringTable.GetString(416393) & CStr(100 * (1 - Real30)) & StringTable.GetString(29085), 0, StringTable.GetString(804509), 0, CurrentHeight)
+        ReportPrinter.WriteRow(Labels06(30), 0, StringTable.GetString(416322) & CStr(100 * (1 - Real30)) & StringTable.GetString(29085), 0, StringTable.GetString(670495), 0, StringTable.GetString(416393) & CStr(100 * (1 - Real30)) & StringTable.GetString(29085), 0, StringTable.GetString(804509), 0, CurrentHeight)
         ReportPrinter.ApplyFormatting(CurrentHeight, 0, 0)
         For k As Integer = 0 To sources.GetUpperBound(0)
-            ReportPrinter.Invoke(sources(k), 0, ValueFormatter.FormatValue(lower(k), Labels01(1)), Number95, ValueFormatter.FormatValue(estimate(k), Labels01(1)), Number95, ValueFormatter.FormatValue(upper(k), Labels01(1)), Number95, ValueFormatter.FormatValue(100 * estimate(k) / Real15, Labels01(2)), Number95, CurrentHeight)
+            ReportPrinter.WriteRow(sources(k), 0, ValueFormatter.FormatValue(lower(k), Labels01(1)), Number95, ValueFormatter.FormatValue(estimate(k), Labels01(1)), Number95, ValueFormatter.FormatValue(upper(k), Labels01(1)), Number95, ValueFormatter.FormatValue(100 * estimate(k) / Real15, Labels01(2)), Number95, CurrentHeight)
         Next k
         ReportPrinter.WriteBlankLine(CurrentHeight)
     End Sub

@@ -19,10 +19,10 @@ Namespace Reporting
 
             ' The header text carries 100 * (1 - Real30) as a number, so Real30 = 0.05 prints as
             ' 95.
-            ReportPrinter.Invoke("", 0, StringTable.GetString(416322) & CStr(100 * (1 - Real30)) & StringTable.GetString(29085), 0, Real35, Number95, StringTable.GetString(416393) & CStr(100 * (1 - Real30)) & StringTable.GetString(29085), 0, StringTable.GetString(1070339), 0, StringTable.GetString(804509), 0, CurrentHeight)
+            ReportPrinter.WriteRow("", 0, StringTable.GetString(416322) & CStr(100 * (1 - Real30)) & StringTable.GetString(29085), 0, Real35, Number95, StringTable.GetString(416393) & CStr(100 * (1 - Real30)) & StringTable.GetString(29085), 0, StringTable.GetString(1070339), 0, StringTable.GetString(804509), 0, CurrentHeight)
 
             ReportPrinter.ApplyFormatting(CurrentHeight, 1, 1)
-            ReportPrinter.Invoke(Labels06(30), 0, Labels06(10), 0, StringTable.GetString(670495), 0, Labels06(10), 0, StringTable.GetString(808542), 0, StringTable.GetString(1070479), 0, CurrentHeight)
+            ReportPrinter.WriteRow(Labels06(30), 0, Labels06(10), 0, StringTable.GetString(670495), 0, Labels06(10), 0, StringTable.GetString(808542), 0, StringTable.GetString(1070479), 0, CurrentHeight)
             ReportPrinter.ApplyFormatting(CurrentHeight, 0, 0)
 
             ' ReDim drops the previous row's strings, so no cell from the row before can leak in.
@@ -39,7 +39,7 @@ Namespace Reporting
             ' and 25. Both need Real15 to be nonzero.
             Payloads01(5) = ValueFormatter.FormatValue(100 * Math.Sqrt(Samples02(1) / Real15), Labels01(2))
             Payloads01(6) = ValueFormatter.FormatValue(100 * Samples02(1) / Real15, Labels01(2))
-            ReportPrinter.Invoke(Payloads01(1), 0, Payloads01(2), Number95, Payloads01(3), Number95, Payloads01(4), Number95, Payloads01(5), Number95, Payloads01(6), Number95, CurrentHeight)
+            ReportPrinter.WriteRow(Payloads01(1), 0, Payloads01(2), Number95, Payloads01(3), Number95, Payloads01(4), Number95, Payloads01(5), Number95, Payloads01(6), Number95, CurrentHeight)
 
             ReDim Payloads01(6)
             Payloads01(1) = StringTable.GetString(1070504)
@@ -48,7 +48,7 @@ Namespace Reporting
             Payloads01(4) = ValueFormatter.FormatValue(Math.Sqrt(Samples09(2)) * Real35, Labels01(1))
             Payloads01(5) = ValueFormatter.FormatValue(100 * Math.Sqrt(Samples02(2) / Real15), Labels01(2))
             Payloads01(6) = ValueFormatter.FormatValue(100 * Samples02(2) / Real15, Labels01(2))
-            ReportPrinter.Invoke(Payloads01(1), 0, Payloads01(2), Number95, Payloads01(3), Number95, Payloads01(4), Number95, Payloads01(5), Number95, Payloads01(6), Number95, CurrentHeight)
+            ReportPrinter.WriteRow(Payloads01(1), 0, Payloads01(2), Number95, Payloads01(3), Number95, Payloads01(4), Number95, Payloads01(5), Number95, Payloads01(6), Number95, CurrentHeight)
 
             ReDim Payloads01(6)
             Payloads01(1) = StringTable.GetString(1070316)
@@ -57,7 +57,7 @@ Namespace Reporting
             Payloads01(4) = ValueFormatter.FormatValue(Math.Sqrt(Samples09(3)) * Real35, Labels01(1))
             Payloads01(5) = ValueFormatter.FormatValue(100 * Math.Sqrt(Samples02(3) / Real15), Labels01(2))
             Payloads01(6) = ValueFormatter.FormatValue(100 * Samples02(3) / Real15, Labels01(2))
-            ReportPrinter.Invoke(Payloads01(1), 0, Payloads01(2), Number95, Payloads01(3), Number95, Payloads01(4), Number95, Payloads01(5), Number95, Payloads01(6), Number95, CurrentHeight)
+            ReportPrinter.WriteRow(Payloads01(1), 0, Payloads01(2), Number95, Payloads01(3), Number95, Payloads01(4), Number95, Payloads01(5), Number95, Payloads01(6), Number95, CurrentHeight)
 
             ReDim Payloads01(7)
             Payloads01(1) = StringTable.GetString(1070375)
@@ -77,7 +77,7 @@ Namespace Reporting
             Payloads01(4) = ValueFormatter.FormatValue(Math.Sqrt(Samples09(4)) * Real35, Labels01(1))
             Payloads01(5) = ValueFormatter.FormatValue(100 * Math.Sqrt(Samples02(4) / Real15), Labels01(2))
             Payloads01(6) = ValueFormatter.FormatValue(100 * Samples02(4) / Real15, Labels01(2))
-            ReportPrinter.Invoke(Payloads01(1), 0, Payloads01(2), Number95, Payloads01(3), Number95, Payloads01(4), Number95, Payloads01(5), Number95, Payloads01(6), Number95, CurrentHeight)
+            ReportPrinter.WriteRow(Payloads01(1), 0, Payloads01(2), Number95, Payloads01(3), Number95, Payloads01(4), Number95, Payloads01(5), Number95, Payloads01(6), Number95, CurrentHeight)
 
             ReDim Payloads01(6)
             Payloads01(1) = StringTable.GetString(1070433)
@@ -86,7 +86,7 @@ Namespace Reporting
             Payloads01(4) = ValueFormatter.FormatValue(Math.Sqrt(Real19) * Real35, Labels01(1))
             Payloads01(5) = ValueFormatter.FormatValue(100 * Math.Sqrt(Real21 / Real15), Labels01(2))
             Payloads01(6) = ValueFormatter.FormatValue(100 * Real21 / Real15, Labels01(2))
-            ReportPrinter.Invoke(Payloads01(1), 0, Payloads01(2), Number95, Payloads01(3), Number95, Payloads01(4), Number95, Payloads01(5), Number95, Payloads01(6), Number95, CurrentHeight)
+            ReportPrinter.WriteRow(Payloads01(1), 0, Payloads01(2), Number95, Payloads01(3), Number95, Payloads01(4), Number95, Payloads01(5), Number95, Payloads01(6), Number95, CurrentHeight)
 
             ReDim Payloads01(6)
             Payloads01(1) = StringTable.GetString(1070448)
@@ -98,7 +98,7 @@ Namespace Reporting
             ' fixed at 100 rather than computed.
             Payloads01(5) = ValueFormatter.FormatValue(100.0, Labels01(2))
             Payloads01(6) = ValueFormatter.FormatValue(100.0, Labels01(2))
-            ReportPrinter.Invoke(Payloads01(1), 0, Payloads01(2), Number95, Payloads01(3), Number95, Payloads01(4), Number95, Payloads01(5), Number95, Payloads01(6), Number95, CurrentHeight)
+            ReportPrinter.WriteRow(Payloads01(1), 0, Payloads01(2), Number95, Payloads01(3), Number95, Payloads01(4), Number95, Payloads01(5), Number95, Payloads01(6), Number95, CurrentHeight)
             ReportPrinter.WriteBlankLine(CurrentHeight)
 
             ' The ratio matches the percent-of-variation cell of the Real21 row divided by 100.

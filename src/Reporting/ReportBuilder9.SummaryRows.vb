@@ -46,14 +46,14 @@ Partial Friend NotInheritable Class ReportBuilder9
                     ReportPrinter.ApplyFormatting(CurrentHeight, 1, 0)
                     ' The confidence labels show 100 * (1 - Real30). For example, a Real30 of 0.05
                     ' prints 95.
-                    ReportPrinter.Invoke(Labels06(20), 0, "", 0, Labels06(22), 0,
+                    ReportPrinter.WriteRow(Labels06(20), 0, "", 0, Labels06(22), 0,
                                          StringTable.GetString(463147), 0,
                                          StringTable.GetString(416322) & CStr(100 * (1 - Real30)) &
                                          StringTable.GetString(29085), 0,
                                          StringTable.GetString(416393) & CStr(100 * (1 - Real30)) &
                                          StringTable.GetString(29085), 0, CurrentHeight)
                     ReportPrinter.ApplyFormatting(CurrentHeight, 1, 1)
-                    ReportPrinter.Invoke(Labels06(30), 0, Labels06(21), 0, Labels06(26), 0,
+                    ReportPrinter.WriteRow(Labels06(30), 0, Labels06(21), 0, Labels06(26), 0,
                                          StringTable.GetString(853024), 0, Labels06(10), 0,
                                          Labels06(10), 0, CurrentHeight)
                     ReportPrinter.ApplyFormatting(CurrentHeight, 0, 0)
@@ -130,7 +130,7 @@ Partial Friend NotInheritable Class ReportBuilder9
                     End If
 
                     ' Only the sample and limit cells receive Number95; the label cells pass 0.
-                    ReportPrinter.Invoke(Payloads01(1), 0,
+                    ReportPrinter.WriteRow(Payloads01(1), 0,
                                          Payloads01(2),
                                          0, Payloads01(3),
                                          0, Payloads01(4),

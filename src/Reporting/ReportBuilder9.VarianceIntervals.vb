@@ -20,9 +20,9 @@ Partial Friend NotInheritable Class ReportBuilder9
 		ReportPrinter.ApplyFormatting(CurrentHeight, 1, 0)
 		' 100 * (1 - Real30) gives the level shown in the heading. For example, Real30 = 0.05
 		' prints 95.
-		ReportPrinter.Invoke("", 0, StringTable.GetString(416322) & CStr(100 * (1 - Real30)) & StringTable.GetString(29085), 0, Real35, Number95, StringTable.GetString(416393) & CStr(100 * (1 - Real30)) & StringTable.GetString(29085), 0, StringTable.GetString(804509), 0, "", 0, CurrentHeight)
+		ReportPrinter.WriteRow("", 0, StringTable.GetString(416322) & CStr(100 * (1 - Real30)) & StringTable.GetString(29085), 0, Real35, Number95, StringTable.GetString(416393) & CStr(100 * (1 - Real30)) & StringTable.GetString(29085), 0, StringTable.GetString(804509), 0, "", 0, CurrentHeight)
 		ReportPrinter.ApplyFormatting(CurrentHeight, 1, 1)
-		ReportPrinter.Invoke(Labels06(30), 0, Labels06(10), 0, StringTable.GetString(670495), 0, Labels06(10), 0, StringTable.GetString(851871), 0, "", 0, CurrentHeight)
+		ReportPrinter.WriteRow(Labels06(30), 0, Labels06(10), 0, StringTable.GetString(670495), 0, Labels06(10), 0, StringTable.GetString(851871), 0, "", 0, CurrentHeight)
 		ReportPrinter.ApplyFormatting(CurrentHeight, 0, 0)
 
 		' Slot 0 is never filled. Slot 6 stays Nothing and prints as an empty trailing cell.
@@ -36,7 +36,7 @@ Partial Friend NotInheritable Class ReportBuilder9
 		' The percentage column always uses the Samples02 estimate. With half-width 3.92 and
 		' Real32 = 50, it shows 7.84.
 		Payloads01(5) = ValueFormatter.FormatValue(Real35 * 100 * Math.Sqrt(Samples02(1)) / Real32, Labels01(2))
-		ReportPrinter.Invoke(Payloads01(1), 0, Payloads01(2), Number95, Payloads01(3), Number95, Payloads01(4), Number95, Payloads01(5), Number95, Payloads01(6), Number95, CurrentHeight)
+		ReportPrinter.WriteRow(Payloads01(1), 0, Payloads01(2), Number95, Payloads01(3), Number95, Payloads01(4), Number95, Payloads01(5), Number95, Payloads01(6), Number95, CurrentHeight)
 
 		Payloads01 = New Object(6) {}
 		Payloads01(1) = StringTable.GetString(1070504)
@@ -44,7 +44,7 @@ Partial Friend NotInheritable Class ReportBuilder9
 		Payloads01(3) = ValueFormatter.FormatValue(Math.Sqrt(Samples02(2)) * Real35, Labels01(1))
 		Payloads01(4) = ValueFormatter.FormatValue(Math.Sqrt(Samples09(2)) * Real35, Labels01(1))
 		Payloads01(5) = ValueFormatter.FormatValue(Real35 * 100 * Math.Sqrt(Samples02(2)) / Real32, Labels01(2))
-		ReportPrinter.Invoke(Payloads01(1), 0, Payloads01(2), Number95, Payloads01(3), Number95, Payloads01(4), Number95, Payloads01(5), Number95, Payloads01(6), Number95, CurrentHeight)
+		ReportPrinter.WriteRow(Payloads01(1), 0, Payloads01(2), Number95, Payloads01(3), Number95, Payloads01(4), Number95, Payloads01(5), Number95, Payloads01(6), Number95, CurrentHeight)
 
 		Payloads01 = New Object(6) {}
 		Payloads01(1) = StringTable.GetString(1070316)
@@ -52,7 +52,7 @@ Partial Friend NotInheritable Class ReportBuilder9
 		Payloads01(3) = ValueFormatter.FormatValue(Math.Sqrt(Samples02(3)) * Real35, Labels01(1))
 		Payloads01(4) = ValueFormatter.FormatValue(Math.Sqrt(Samples09(3)) * Real35, Labels01(1))
 		Payloads01(5) = ValueFormatter.FormatValue(Real35 * 100 * Math.Sqrt(Samples02(3)) / Real32, Labels01(2))
-		ReportPrinter.Invoke(Payloads01(1), 0, Payloads01(2), Number95, Payloads01(3), Number95, Payloads01(4), Number95, Payloads01(5), Number95, Payloads01(6), Number95, CurrentHeight)
+		ReportPrinter.WriteRow(Payloads01(1), 0, Payloads01(2), Number95, Payloads01(3), Number95, Payloads01(4), Number95, Payloads01(5), Number95, Payloads01(6), Number95, CurrentHeight)
 
 		' This row passes seven cells instead of six, so slots 6 and 7 both print empty.
 		Payloads01 = New Object(7) {}
@@ -69,7 +69,7 @@ Partial Friend NotInheritable Class ReportBuilder9
 		Payloads01(3) = ValueFormatter.FormatValue(Math.Sqrt(Samples02(4)) * Real35, Labels01(1))
 		Payloads01(4) = ValueFormatter.FormatValue(Math.Sqrt(Samples09(4)) * Real35, Labels01(1))
 		Payloads01(5) = ValueFormatter.FormatValue(Real35 * 100 * Math.Sqrt(Samples02(4)) / Real32, Labels01(2))
-		ReportPrinter.Invoke(Payloads01(1), 0, Payloads01(2), Number95, Payloads01(3), Number95, Payloads01(4), Number95, Payloads01(5), Number95, Payloads01(6), Number95, CurrentHeight)
+		ReportPrinter.WriteRow(Payloads01(1), 0, Payloads01(2), Number95, Payloads01(3), Number95, Payloads01(4), Number95, Payloads01(5), Number95, Payloads01(6), Number95, CurrentHeight)
 
 		Payloads01 = New Object(6) {}
 		Payloads01(1) = StringTable.GetString(1070433)
@@ -80,7 +80,7 @@ Partial Friend NotInheritable Class ReportBuilder9
 		' further down. It has to be set before that check runs.
 		Real01 = Real35 * 100 * Math.Sqrt(Real21) / Real32
 		Payloads01(5) = ValueFormatter.FormatValue(Real01, Labels01(2))
-		ReportPrinter.Invoke(Payloads01(1), 0, Payloads01(2), Number95, Payloads01(3), Number95, Payloads01(4), Number95, Payloads01(5), Number95, Payloads01(6), Number95, CurrentHeight)
+		ReportPrinter.WriteRow(Payloads01(1), 0, Payloads01(2), Number95, Payloads01(3), Number95, Payloads01(4), Number95, Payloads01(5), Number95, Payloads01(6), Number95, CurrentHeight)
 
 		Payloads01 = New Object(6) {}
 		Payloads01(1) = StringTable.GetString(1070448)
@@ -88,7 +88,7 @@ Partial Friend NotInheritable Class ReportBuilder9
 		Payloads01(3) = ValueFormatter.FormatValue(Math.Sqrt(Real15) * Real35, Labels01(1))
 		Payloads01(4) = ValueFormatter.FormatValue(Math.Sqrt(Real13) * Real35, Labels01(1))
 		Payloads01(5) = ValueFormatter.FormatValue(Real35 * 100 * Math.Sqrt(Real15) / Real32, Labels01(2))
-		ReportPrinter.Invoke(Payloads01(1), 0, Payloads01(2), Number95, Payloads01(3), Number95, Payloads01(4), Number95, Payloads01(5), Number95, Payloads01(6), Number95, CurrentHeight)
+		ReportPrinter.WriteRow(Payloads01(1), 0, Payloads01(2), Number95, Payloads01(3), Number95, Payloads01(4), Number95, Payloads01(5), Number95, Payloads01(6), Number95, CurrentHeight)
 		ReportPrinter.WriteBlankLine(CurrentHeight)
 
 		' This reuses the array from the last row and overwrites slots 1 to 3 with raw numbers

@@ -340,8 +340,8 @@ LblErreur:
         ReportSection.FirstSectionTitle = 1
         ReportPrinter.WriteSectionTitle(RegressionData.MeanLabel & StringTable.GetString(1017669), 0, ReportSection)
         ReportPrinter.ApplyTabStops(StyleSlots(3), ReportSection)
-        ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(84070) & RegressionData.cv1, 0, StringTable.GetString(84133) & RegressionData.cv1, 0, ReportSection)
-        ReportPrinter.Invoke(StringTable.GetString(340278), 0, StringTable.GetString(348075), 0, StringTable.GetString(340963), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, ReportSection)
+        ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(84070) & RegressionData.cv1, 0, StringTable.GetString(84133) & RegressionData.cv1, 0, ReportSection)
+        ReportPrinter.WriteRow(StringTable.GetString(340278), 0, StringTable.GetString(348075), 0, StringTable.GetString(340963), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, ReportSection)
         ReportPrinter.ApplyFormatting(ReportSection, 0, 0)
 
         ReDim cellValues(5)
@@ -356,7 +356,7 @@ LblErreur:
         cellValues(3) = ValueFormatter.FormatValue(RegressionData.FirstStat.Value, RegressionData.ValueFormat)
         cellValues(4) = ValueFormatter.FormatValue(RegressionData.FirstStat.Lower, RegressionData.ValueFormat)
         cellValues(5) = ValueFormatter.FormatValue(RegressionData.FirstStat.Upper, RegressionData.ValueFormat)
-        ReportPrinter.Invoke(cellValues(1), 0, cellValues(2), DecimalPt, cellValues(3), DecimalPt, cellValues(4), DecimalPt, cellValues(5), DecimalPt, ReportSection)
+        ReportPrinter.WriteRow(cellValues(1), 0, cellValues(2), DecimalPt, cellValues(3), DecimalPt, cellValues(4), DecimalPt, cellValues(5), DecimalPt, ReportSection)
 
         ReDim cellValues(5)
         If RegressionData.HypoType = 0 Then
@@ -368,7 +368,7 @@ LblErreur:
         cellValues(3) = ValueFormatter.FormatValue(RegressionData.SecondStat.Value, RegressionData.ValueFormat)
         cellValues(4) = ValueFormatter.FormatValue(RegressionData.SecondStat.Lower, RegressionData.ValueFormat)
         cellValues(5) = ValueFormatter.FormatValue(RegressionData.SecondStat.Upper, RegressionData.ValueFormat)
-        ReportPrinter.Invoke(cellValues(1), 0, cellValues(2), DecimalPt, cellValues(3), DecimalPt, cellValues(4), DecimalPt, cellValues(5), DecimalPt, ReportSection)
+        ReportPrinter.WriteRow(cellValues(1), 0, cellValues(2), DecimalPt, cellValues(3), DecimalPt, cellValues(4), DecimalPt, cellValues(5), DecimalPt, ReportSection)
 
         ReDim cellValues(5)
         If RegressionData.HypoType = 0 Then
@@ -379,7 +379,7 @@ LblErreur:
         cellValues(3) = ValueFormatter.FormatValue(RegressionData.ThirdStat.Value, RegressionData.ValueFormat)
         cellValues(4) = ValueFormatter.FormatValue(RegressionData.ThirdStat.Lower, RegressionData.ValueFormat)
         cellValues(5) = ValueFormatter.FormatValue(RegressionData.ThirdStat.Upper, RegressionData.ValueFormat)
-        ReportPrinter.Invoke(cellValues(1), 0, cellValues(2), DecimalPt, cellValues(3), DecimalPt, cellValues(4), DecimalPt, cellValues(5), DecimalPt, ReportSection)
+        ReportPrinter.WriteRow(cellValues(1), 0, cellValues(2), DecimalPt, cellValues(3), DecimalPt, cellValues(4), DecimalPt, cellValues(5), DecimalPt, ReportSection)
 
         ReDim cellValues(5)
         If RegressionData.HypoType = 0 Then
@@ -390,7 +390,7 @@ LblErreur:
         cellValues(3) = ValueFormatter.FormatValue(RegressionData.FourthMeasure.Value, RegressionData.ValueFormat)
         cellValues(4) = ValueFormatter.FormatValue(RegressionData.FourthMeasure.Lower, RegressionData.ValueFormat)
         cellValues(5) = ValueFormatter.FormatValue(RegressionData.FourthMeasure.Upper, RegressionData.ValueFormat)
-        ReportPrinter.Invoke(cellValues(1), 0, cellValues(2), DecimalPt, cellValues(3), DecimalPt, cellValues(4), DecimalPt, cellValues(5), DecimalPt, ReportSection)
+        ReportPrinter.WriteRow(cellValues(1), 0, cellValues(2), DecimalPt, cellValues(3), DecimalPt, cellValues(4), DecimalPt, cellValues(5), DecimalPt, ReportSection)
         ReportPrinter.WriteBlankLine(ReportSection)
 
         ReportPrinter.WriteCells(StringTable.GetString(17547), 0, ReportSection)
@@ -450,9 +450,9 @@ LblErreur:
         ReportPrinter.ApplyFormatting(ReportSection, 1, 1)
         ReportSection.FirstSectionTitle = 1
         ReportPrinter.WriteSectionTitle(StringTable.GetString(1018041) & RegressionData.MeanLabel & StringTable.GetString(808044), 0, ReportSection)
-        ReportPrinter.Invoke("", 0, "", 0, StringTable.GetString(958769), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(922868), 0, ReportSection)
-        ReportPrinter.Invoke(StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, StringTable.GetString(797620), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(1013301) & RegressionData.ProbLabelPrefix, 0, ReportSection)
-        ReportPrinter.Invoke(StringTable.GetString(437238), 0, StringTable.GetString(1018088), 0, StringTable.GetString(1018099), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(799963), 0, ReportSection)
+        ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(958769), 0, StringTable.GetString(348075), 0, "", 0, StringTable.GetString(922868), 0, ReportSection)
+        ReportPrinter.WriteRow(StringTable.GetString(348075), 0, StringTable.GetString(348075), 0, StringTable.GetString(797620), 0, StringTable.GetString(340278), 0, StringTable.GetString(799954), 0, StringTable.GetString(1013301) & RegressionData.ProbLabelPrefix, 0, ReportSection)
+        ReportPrinter.WriteRow(StringTable.GetString(437238), 0, StringTable.GetString(1018088), 0, StringTable.GetString(1018099), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(799963), 0, ReportSection)
         ReportPrinter.ApplyFormatting(ReportSection, 0, 0)
 
         ' ResultText and UnParam are passed in and printed right after each call, and nothing else
@@ -460,7 +460,7 @@ LblErreur:
         ' the row that prints its result. Otherwise the row would show the previous test's
         ' outcome.
         TextLayout.EvaluateTest(0, RegressionData.FourthStat.UnParam, RegressionData.ProbThreshold, EionEsauv, SeriesName, ResultText, UnParam)
-        ReportPrinter.Invoke(StringTable.GetString(1018108), 0, StringTable.GetString(20296), 0, RowLabel, 0, ValueFormatter.FormatValue(RegressionData.FourthStat.Statistic, RegressionData.ValueFormat), DecimalPt, ValueFormatter.FormatValue(UnParam, RegressionData.ProbFormat), DecimalPt, ResultText, 0, ReportSection)
+        ReportPrinter.WriteRow(StringTable.GetString(1018108), 0, StringTable.GetString(20296), 0, RowLabel, 0, ValueFormatter.FormatValue(RegressionData.FourthStat.Statistic, RegressionData.ValueFormat), DecimalPt, ValueFormatter.FormatValue(UnParam, RegressionData.ProbFormat), DecimalPt, ResultText, 0, ReportSection)
 
         If RegressionData.HypoType = 0 Then
             RowLabel = StringTable.GetString(1018117) & RegressionData.SixthStat.Level
@@ -477,9 +477,9 @@ LblErreur:
         ' and prints under RowLabel. The second uses mode 0 with SeriesName and prints under
         ' RowLabel2.
         TextLayout.EvaluateTest(1, RegressionData.SeventhStat.UnParam, RegressionData.ProbThreshold, EionEsauv, SeriesName2, ResultText, UnParam)
-        ReportPrinter.Invoke(StringTable.GetString(1018261), 0, StringTable.GetString(28070), 0, RowLabel, 0, ValueFormatter.FormatValue(RegressionData.SeventhStat.Statistic, RegressionData.ValueFormat), DecimalPt, ValueFormatter.FormatValue(UnParam, RegressionData.ProbFormat), DecimalPt, ResultText, 0, ReportSection)
+        ReportPrinter.WriteRow(StringTable.GetString(1018261), 0, StringTable.GetString(28070), 0, RowLabel, 0, ValueFormatter.FormatValue(RegressionData.SeventhStat.Statistic, RegressionData.ValueFormat), DecimalPt, ValueFormatter.FormatValue(UnParam, RegressionData.ProbFormat), DecimalPt, ResultText, 0, ReportSection)
         TextLayout.EvaluateTest(0, RegressionData.SeventhStat.UnParam, RegressionData.ProbThreshold, EionEsauv, SeriesName, ResultText, UnParam)
-        ReportPrinter.Invoke(StringTable.GetString(1018280), 0, StringTable.GetString(28070), 0, RowLabel2, 0, ValueFormatter.FormatValue(RegressionData.SeventhStat.Statistic, RegressionData.ValueFormat), DecimalPt, ValueFormatter.FormatValue(UnParam, RegressionData.ProbFormat), DecimalPt, ResultText, 0, ReportSection)
+        ReportPrinter.WriteRow(StringTable.GetString(1018280), 0, StringTable.GetString(28070), 0, RowLabel2, 0, ValueFormatter.FormatValue(RegressionData.SeventhStat.Statistic, RegressionData.ValueFormat), DecimalPt, ValueFormatter.FormatValue(UnParam, RegressionData.ProbFormat), DecimalPt, ResultText, 0, ReportSection)
         ReportPrinter.WriteBlankLine(ReportSection)
 
         ReportSettings.PageLayout.CurrentPage = 4000

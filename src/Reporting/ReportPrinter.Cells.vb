@@ -96,16 +96,16 @@ Partial Module ReportPrinter
 			Case 5
 				If Len(values(1)) > labelWidth Then
 					WriteCells(values(1), 0, state)
-					Invoke("", 0, values(2), valueFormat, values(3), valueFormat, values(4), valueFormat, values(5), valueFormat, state)
+					WriteRow("", 0, values(2), valueFormat, values(3), valueFormat, values(4), valueFormat, values(5), valueFormat, state)
 				Else
-					Invoke(values(1), 0, values(2), valueFormat, values(3), valueFormat, values(4), valueFormat, values(5), valueFormat, state)
+					WriteRow(values(1), 0, values(2), valueFormat, values(3), valueFormat, values(4), valueFormat, values(5), valueFormat, state)
 				End If
 			Case 6
 				If Len(values(1)) > labelWidth Then
 					WriteCells(values(1), 0, state)
-					Invoke("", 0, values(2), valueFormat, values(3), valueFormat, values(4), valueFormat, values(5), valueFormat, values(6), valueFormat, state)
+					WriteRow("", 0, values(2), valueFormat, values(3), valueFormat, values(4), valueFormat, values(5), valueFormat, values(6), valueFormat, state)
 				Else
-					Invoke(values(1), 0, values(2), valueFormat, values(3), valueFormat, values(4), valueFormat, values(5), valueFormat, values(6), valueFormat, state)
+					WriteRow(values(1), 0, values(2), valueFormat, values(3), valueFormat, values(4), valueFormat, values(5), valueFormat, values(6), valueFormat, state)
 				End If
 			Case 7
 				If Len(values(1)) > labelWidth Then
@@ -124,9 +124,9 @@ Partial Module ReportPrinter
 			Case 9
 				If Len(values(1)) > labelWidth Then
 					WriteCells(values(1), 0, state)
-					Invoke("", 0, values(2), valueFormat, values(3), valueFormat, values(4), valueFormat, values(5), valueFormat, values(6), valueFormat, values(7), valueFormat, values(8), valueFormat, values(9), valueFormat, state)
+					WriteRow("", 0, values(2), valueFormat, values(3), valueFormat, values(4), valueFormat, values(5), valueFormat, values(6), valueFormat, values(7), valueFormat, values(8), valueFormat, values(9), valueFormat, state)
 				Else
-					Invoke(values(1), 0, values(2), valueFormat, values(3), valueFormat, values(4), valueFormat, values(5), valueFormat, values(6), valueFormat, values(7), valueFormat, values(8), valueFormat, values(9), valueFormat, state)
+					WriteRow(values(1), 0, values(2), valueFormat, values(3), valueFormat, values(4), valueFormat, values(5), valueFormat, values(6), valueFormat, values(7), valueFormat, values(8), valueFormat, values(9), valueFormat, state)
 				End If
 		End Select
 	End Sub

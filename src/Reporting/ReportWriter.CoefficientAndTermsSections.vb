@@ -29,10 +29,10 @@ Partial Friend NotInheritable Class ReportWriter
 
 				ReportPrinter.ApplyTabStops(_rulers(5), Header)
 
-				ReportPrinter.Invoke("", 0, StringTable.GetString(201726), 0, StringTable.GetString(942393), 0, StringTable.GetString(416322) & _model.Method & StringTable.GetString(29085), 0, StringTable.GetString(416393) & _model.Method & StringTable.GetString(29085), 0, Header)
+				ReportPrinter.WriteRow("", 0, StringTable.GetString(201726), 0, StringTable.GetString(942393), 0, StringTable.GetString(416322) & _model.Method & StringTable.GetString(29085), 0, StringTable.GetString(416393) & _model.Method & StringTable.GetString(29085), 0, Header)
 
-				ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(824648), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, Header)
-				ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(899406), 0, StringTable.GetString(951543), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, Header)
+				ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(824648), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, Header)
+				ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(899406), 0, StringTable.GetString(951543), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, Header)
 
 				ReportPrinter.ApplyFormatting(Header, 0, 0)
 
@@ -101,9 +101,9 @@ Partial Friend NotInheritable Class ReportWriter
 			' still counts as one line toward PageLimit.
 			If Len(RowValues(1)) > _model.Levels Then
 				ReportPrinter.WriteCells(RowValues(1), 0, Header)
-				ReportPrinter.Invoke("", 0, RowValues(2), FieldWidth, RowValues(3), FieldWidth, RowValues(4), FieldWidth, RowValues(5), FieldWidth, Header)
+				ReportPrinter.WriteRow("", 0, RowValues(2), FieldWidth, RowValues(3), FieldWidth, RowValues(4), FieldWidth, RowValues(5), FieldWidth, Header)
 			Else
-				ReportPrinter.Invoke(RowValues(1), 0, RowValues(2), FieldWidth, RowValues(3), FieldWidth, RowValues(4), FieldWidth, RowValues(5), FieldWidth, Header)
+				ReportPrinter.WriteRow(RowValues(1), 0, RowValues(2), FieldWidth, RowValues(3), FieldWidth, RowValues(4), FieldWidth, RowValues(5), FieldWidth, Header)
 			End If
 
 			' Resetting at PageLimit makes the next row write the headings again.
@@ -131,10 +131,10 @@ Partial Friend NotInheritable Class ReportWriter
 		ReportPrinter.WriteSectionTitle(StringTable.GetString(654051), 0, Header)
 
 		ReportPrinter.ApplyFormatting(Header, 1, 1)
-		ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(959378), 0, "", 0, "", 0, Header)
-		ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(959395), 0, "", 0, "", 0, Header)
-		ReportPrinter.Invoke(StringTable.GetString(799489), 0, "", 0, "", 0, StringTable.GetString(950567), 0, StringTable.GetString(799954), 0, "", 0, Header)
-		ReportPrinter.Invoke(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(950567), 0, StringTable.GetString(960394), 0, StringTable.GetString(799963), 0, "", 0, Header)
+		ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(959378), 0, "", 0, "", 0, Header)
+		ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(959395), 0, "", 0, "", 0, Header)
+		ReportPrinter.WriteRow(StringTable.GetString(799489), 0, "", 0, "", 0, StringTable.GetString(950567), 0, StringTable.GetString(799954), 0, "", 0, Header)
+		ReportPrinter.WriteRow(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(950567), 0, StringTable.GetString(960394), 0, StringTable.GetString(799963), 0, "", 0, Header)
 		ReportPrinter.ApplyFormatting(Header, 0, 0)
 
 
@@ -198,9 +198,9 @@ Partial Friend NotInheritable Class ReportWriter
 
 			If Len(RowValues(1)) > _model.Levels Then
 				ReportPrinter.WriteCells(RowValues(1), 0, Header)
-				ReportPrinter.Invoke("", 0, RowValues(2), 0, RowValues(3), FieldWidth, RowValues(4), FieldWidth, RowValues(5), FieldWidth, RowValues(6), FieldWidth, Header)
+				ReportPrinter.WriteRow("", 0, RowValues(2), 0, RowValues(3), FieldWidth, RowValues(4), FieldWidth, RowValues(5), FieldWidth, RowValues(6), FieldWidth, Header)
 			Else
-				ReportPrinter.Invoke(RowValues(1), 0, RowValues(2), FieldWidth, RowValues(3), FieldWidth, RowValues(4), FieldWidth, RowValues(5), FieldWidth, RowValues(6), FieldWidth, Header)
+				ReportPrinter.WriteRow(RowValues(1), 0, RowValues(2), FieldWidth, RowValues(3), FieldWidth, RowValues(4), FieldWidth, RowValues(5), FieldWidth, RowValues(6), FieldWidth, Header)
 			End If
 
 			' There is no reset once TermIndex reaches NumTerms, so the closing model row never

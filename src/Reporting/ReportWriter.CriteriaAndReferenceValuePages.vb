@@ -67,7 +67,7 @@ Partial Friend NotInheritable Class ReportWriter
             Next
 			' The summary value is 2 * NumActiveXs / Kappa. For example, 3 and 60 give 0.1. With
 			' Kappa zero, Double division gives infinity, not an error.
-			ReportPrinter.Invoke(StringTable.GetString(1183557), 0, "", 0, "", 0, "", 0, "", 0, ValueFormatter.FormatValue(2.0 * _subModel.NumActiveXs / _model.Kappa, _formatStrings(5)), 0, Header)
+			ReportPrinter.WriteRow(StringTable.GetString(1183557), 0, "", 0, "", 0, "", 0, "", 0, ValueFormatter.FormatValue(2.0 * _subModel.NumActiveXs / _model.Kappa, _formatStrings(5)), 0, Header)
             ReportPrinter.WriteSectionBreaks(Header)
         End If
     End Sub

@@ -27,7 +27,7 @@ Namespace Reporting
 					ReportPrinter.ApplyFormatting(Header, 1, 1)
 					ReportPrinter.WriteSectionTitle(StringTable.GetString(680452), 0, Header)
 
-					ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, StringTable.GetString(416322) & _model.Method & StringTable.GetString(29085), 0, StringTable.GetString(416393) & _model.Method & StringTable.GetString(29085), 0, Header)
+					ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, StringTable.GetString(416322) & _model.Method & StringTable.GetString(29085), 0, StringTable.GetString(416393) & _model.Method & StringTable.GetString(29085), 0, Header)
 					ReportPrinter.WriteRow("", 0, _model.Label2, 0, StringTable.GetString(568862), 0, StringTable.GetString(128886), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, _model.Caption, 0, Header)
 					ReportPrinter.WriteRow(StringTable.GetString(553675), 0, StringTable.GetString(1072033), 0, StringTable.GetString(340963), 0, StringTable.GetString(340974), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, StringTable.GetString(1072040), 0, Header)
 					ReportPrinter.ApplyFormatting(Header, 0, 0)

@@ -29,9 +29,9 @@ Partial Friend NotInheritable Class ReportWriter
                 ReportPrinter.ApplyFormatting(Header, 1, 1)
                 ReportPrinter.WriteSectionTitle(StringTable.GetString(867053), 0, Header)
                 ReportPrinter.ApplyFormatting(Header, 1, 1)
-                ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(1113277), 0, StringTable.GetString(959441), 0, StringTable.GetString(959441), 0, Header)
-                ReportPrinter.Invoke(StringTable.GetString(950907), 0, "", 0, StringTable.GetString(843027), 0, StringTable.GetString(1087155), 0, StringTable.GetString(953401), 0, StringTable.GetString(953401), 0, Header)
-                ReportPrinter.Invoke(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(843034), 0, StringTable.GetString(950907), 0, StringTable.GetString(1111404), 0, StringTable.GetString(1113288), 0, Header)
+                ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(1113277), 0, StringTable.GetString(959441), 0, StringTable.GetString(959441), 0, Header)
+                ReportPrinter.WriteRow(StringTable.GetString(950907), 0, "", 0, StringTable.GetString(843027), 0, StringTable.GetString(1087155), 0, StringTable.GetString(953401), 0, StringTable.GetString(953401), 0, Header)
+                ReportPrinter.WriteRow(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(843034), 0, StringTable.GetString(950907), 0, StringTable.GetString(1111404), 0, StringTable.GetString(1113288), 0, Header)
                 ReportPrinter.ApplyFormatting(Header, 0, 0)
             End If
             _linesOnPage = _linesOnPage + 1
@@ -81,9 +81,9 @@ Partial Friend NotInheritable Class ReportWriter
             ' line.
             If Len(RowValues((1))) > _model.Levels Then
                 ReportPrinter.WriteCells(RowValues((1)), 0, Header)
-                ReportPrinter.Invoke("", 0, RowValues((2)), 0, RowValues((3)), FieldWidth, RowValues((4)), FieldWidth, RowValues((5)), FieldWidth, RowValues((6)), FieldWidth, Header)
+                ReportPrinter.WriteRow("", 0, RowValues((2)), 0, RowValues((3)), FieldWidth, RowValues((4)), FieldWidth, RowValues((5)), FieldWidth, RowValues((6)), FieldWidth, Header)
             Else
-                ReportPrinter.Invoke(RowValues((1)), 0, RowValues((2)), FieldWidth, RowValues((3)), FieldWidth, RowValues((4)), FieldWidth, RowValues((5)), FieldWidth, RowValues((6)), FieldWidth, Header)
+                ReportPrinter.WriteRow(RowValues((1)), 0, RowValues((2)), FieldWidth, RowValues((3)), FieldWidth, RowValues((4)), FieldWidth, RowValues((5)), FieldWidth, RowValues((6)), FieldWidth, Header)
             End If
             ' The page counter resets only while TermIndex is below NumTerms, so the last rows
             ' stay on the current page without a new heading.

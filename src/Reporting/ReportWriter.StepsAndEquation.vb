@@ -76,8 +76,8 @@ Namespace Reporting
                     ReportPrinter.WriteSectionTitle(StringTable.GetString(867281), 0, Header)
                     ReportPrinter.WriteBlankLine(Header)
                     ReportPrinter.ApplyTabStops(_rulers(8), Header)
-                    ReportPrinter.Invoke(StringTable.GetString(840588), 0, StringTable.GetString(843027), 0, "", 0, "", 0, "", 0, Header)
-                    ReportPrinter.Invoke(StringTable.GetString(951249), 0, StringTable.GetString(843034), 0, StringTable.GetString(650404), 0, StringTable.GetString(950567), 0, StringTable.GetString(1135969), 0, Header)
+                    ReportPrinter.WriteRow(StringTable.GetString(840588), 0, StringTable.GetString(843027), 0, "", 0, "", 0, "", 0, Header)
+                    ReportPrinter.WriteRow(StringTable.GetString(951249), 0, StringTable.GetString(843034), 0, StringTable.GetString(650404), 0, StringTable.GetString(950567), 0, StringTable.GetString(1135969), 0, Header)
                     ReportPrinter.ApplyFormatting(Header, 0, 0)
                 End If
                 _linesOnPage += 1
@@ -98,7 +98,7 @@ Namespace Reporting
                 RowValues(4) = ValueFormatter.FormatValue(_pivotValue, _formatStrings(6))
                 ' Adds two per term to the doubled drop. Example: 10 with 3 terms gives 16.
                 RowValues(5) = ValueFormatter.FormatValue(_pivotValue + ActiveIndex + ActiveIndex, _formatStrings(6))
-                ReportPrinter.Invoke(RowValues(1), 0, RowValues(2), FieldWidth, RowValues(3), FieldWidth, RowValues(4), FieldWidth, RowValues(5), FieldWidth, Header)
+                ReportPrinter.WriteRow(RowValues(1), 0, RowValues(2), FieldWidth, RowValues(3), FieldWidth, RowValues(4), FieldWidth, RowValues(5), FieldWidth, Header)
                 If (_linesOnPage = ReportSettings.PageLayout.PageLimit) Or (ActiveIndex = _model.Window) Then _linesOnPage = 0
             Next
             ReportPrinter.WriteSectionBreaks(Header)

@@ -64,12 +64,12 @@ Partial Module ReportWriter3
                             ReportPrinter.SetRulerSixTabStops(rulers(8), 7, 0.5, 1.65, 2.75, 3.75, 4.75, 5.75, 6.5, 0, 0, 1, 1, 1, 1, 1)
                             ReportPrinter.ApplyTabStops(rulers(8), he)
                             colOffset = 1 ' Extra column for group name
-                            ReportPrinter.Invoke(StringTable.GetString(111410), 0, StringTable.GetString(487539), 0, StringTable.GetString(143770), 0, StringTable.GetString(623777), 0, StringTable.GetString(81888), 0, StringTable.GetString(81903), 0, he)
+                            ReportPrinter.WriteRow(StringTable.GetString(111410), 0, StringTable.GetString(487539), 0, StringTable.GetString(143770), 0, StringTable.GetString(623777), 0, StringTable.GetString(81888), 0, StringTable.GetString(81903), 0, he)
                         Else
                             ReportPrinter.SetRulerSixTabStops(rulers(8), 7, 0.5, 2, 3, 4, 5, 6, 6.5, 0, 1, 1, 1, 1, 1, 1)
                             ReportPrinter.ApplyTabStops(rulers(8), he)
                             colOffset = 0
-                            ReportPrinter.Invoke(StringTable.GetString(487539), 0, StringTable.GetString(143770), 0, StringTable.GetString(623777), 0, StringTable.GetString(81888), 0, StringTable.GetString(81903), 0, he)
+                            ReportPrinter.WriteRow(StringTable.GetString(487539), 0, StringTable.GetString(143770), 0, StringTable.GetString(623777), 0, StringTable.GetString(81888), 0, StringTable.GetString(81903), 0, he)
                         End If
                         ReportPrinter.ApplyFormatting(he, 0, 0)
                         headerShown = 1
@@ -110,7 +110,7 @@ Partial Module ReportWriter3
                         ' Only cells 1 to 6 are printed. With one group colOffset is 0, so the
                         ' group label lands in cells(0) and never shows. With several groups the
                         ' label fills cells(1).
-                        ReportPrinter.Invoke(cells(1), 0, cells(2), 0, cells(3), km.Dbl, cells(4), km.Dbl, cells(5), km.Dbl, cells(6), km.Dbl, he)
+                        ReportPrinter.WriteRow(cells(1), 0, cells(2), 0, cells(3), km.Dbl, cells(4), km.Dbl, cells(5), km.Dbl, cells(6), km.Dbl, he)
                         rowKind += 1
                     Loop While rowKind <= 3
                     ' The reset threshold here is PageLimit - 2 rather than PageLimit as in other
@@ -205,10 +205,10 @@ Partial Module ReportWriter3
                 ReportPrinter.ApplyFormatting(he, 1, 1)
                 ReportPrinter.WriteSectionTitle(StringTable.GetString(1084610), 0, he)
                 ReportPrinter.ApplyTabStops(rulers(13), he)
-                ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, StringTable.GetString(928295), 0, StringTable.GetString(1084653), 0, he)
-                ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, StringTable.GetString(348075), 0, StringTable.GetString(1084674), 0, he)
-                ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(799954), 0, StringTable.GetString(799954), 0, StringTable.GetString(579484), 0, he)
-                ReportPrinter.Invoke(StringTable.GetString(892919), 0, StringTable.GetString(362985), 0, StringTable.GetString(797856), 0, StringTable.GetString(1084693), 0, StringTable.GetString(1084693), 0, StringTable.GetString(1084706), 0, he)
+                ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, StringTable.GetString(928295), 0, StringTable.GetString(1084653), 0, he)
+                ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, StringTable.GetString(348075), 0, StringTable.GetString(1084674), 0, he)
+                ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(799954), 0, StringTable.GetString(799954), 0, StringTable.GetString(579484), 0, he)
+                ReportPrinter.WriteRow(StringTable.GetString(892919), 0, StringTable.GetString(362985), 0, StringTable.GetString(797856), 0, StringTable.GetString(1084693), 0, StringTable.GetString(1084693), 0, StringTable.GetString(1084706), 0, he)
                 ReportPrinter.ApplyFormatting(he, 0, 0)
                 For testNo = 1 To km.NumTests
                     ReDim cells(6)
@@ -226,7 +226,7 @@ Partial Module ReportWriter3
                     ' above zero. Otherwise that cell stays empty.
                     If km.NMC > 0 Then cells(5) = ValueFormatter.FormatValue(km.RandProb(testNo), km.FmtPct)
                     cells(6) = titles(testNo + 50)
-                    ReportPrinter.Invoke(cells(1), 0, cells(2), km.Dbl, cells(3), km.Dbl, cells(4), km.Dbl, cells(5), km.Dbl, cells(6), 0, he)
+                    ReportPrinter.WriteRow(cells(1), 0, cells(2), km.Dbl, cells(3), km.Dbl, cells(4), km.Dbl, cells(5), km.Dbl, cells(6), 0, he)
                 Next testNo
                 If km.NMC > 0 Then ReportPrinter.WriteCells(StringTable.GetString(1074680) & CStr(km.NMC) & StringTable.GetString(1074769), 0, he)
                 ReportPrinter.WriteBlankLine(he)
@@ -327,9 +327,9 @@ Partial Module ReportWriter3
                             ReportPrinter.WriteSectionTitle(StringTable.GetString(1085462), 0, he)
                             If km.NumGroups = 1 Then
                                 ReportPrinter.ApplyTabStops(rulers(4), he)
-                                ReportPrinter.Invoke("", 0, StringTable.GetString(802546), 0, StringTable.GetString(128886), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, "", 0, he)
-                                ReportPrinter.Invoke(StringTable.GetString(1084541), 0, StringTable.GetString(215447), 0, StringTable.GetString(340974), 0, km.CLAlphaStr + StringTable.GetString(912713), 0, km.CLAlphaStr + StringTable.GetString(912713), 0, StringTable.GetString(985623), 0, he)
-                                ReportPrinter.Invoke(StringTable.GetString(1084552), 0, StringTable.GetString(1084569), 0, StringTable.GetString(1084578), 0, StringTable.GetString(1084593), 0, StringTable.GetString(1084593), 0, StringTable.GetString(884549), 0, he)
+                                ReportPrinter.WriteRow("", 0, StringTable.GetString(802546), 0, StringTable.GetString(128886), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, "", 0, he)
+                                ReportPrinter.WriteRow(StringTable.GetString(1084541), 0, StringTable.GetString(215447), 0, StringTable.GetString(340974), 0, km.CLAlphaStr + StringTable.GetString(912713), 0, km.CLAlphaStr + StringTable.GetString(912713), 0, StringTable.GetString(985623), 0, he)
+                                ReportPrinter.WriteRow(StringTable.GetString(1084552), 0, StringTable.GetString(1084569), 0, StringTable.GetString(1084578), 0, StringTable.GetString(1084593), 0, StringTable.GetString(1084593), 0, StringTable.GetString(884549), 0, he)
                                 ReportPrinter.ApplyFormatting(he, 0, 0)
                             Else
                                 ReportPrinter.ApplyTabStops(rulers(4), he)
@@ -464,16 +464,16 @@ Partial Module ReportWriter3
                             ReportPrinter.WriteSectionTitle(StringTable.GetString(640141), 0, he)
                             If km.NumGroups = 1 Then
                                 ReportPrinter.ApplyTabStops(rulers(2), he)
-                                ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, he)
-                                ReportPrinter.Invoke("", 0, "", 0, "", 0, km.CLAlphaStr + StringTable.GetString(912713), 0, km.CLAlphaStr + StringTable.GetString(912713), 0, he)
-                                ReportPrinter.Invoke(StringTable.GetString(220365), 0, StringTable.GetString(220365), 0, StringTable.GetString(215447), 0, StringTable.GetString(215447), 0, StringTable.GetString(215447), 0, he)
-                                ReportPrinter.Invoke(StringTable.GetString(1085527), 0, StringTable.GetString(1019260), 0, StringTable.GetString(423290), 0, StringTable.GetString(423290), 0, StringTable.GetString(423290), 0, he)
+                                ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, he)
+                                ReportPrinter.WriteRow("", 0, "", 0, "", 0, km.CLAlphaStr + StringTable.GetString(912713), 0, km.CLAlphaStr + StringTable.GetString(912713), 0, he)
+                                ReportPrinter.WriteRow(StringTable.GetString(220365), 0, StringTable.GetString(220365), 0, StringTable.GetString(215447), 0, StringTable.GetString(215447), 0, StringTable.GetString(215447), 0, he)
+                                ReportPrinter.WriteRow(StringTable.GetString(1085527), 0, StringTable.GetString(1019260), 0, StringTable.GetString(423290), 0, StringTable.GetString(423290), 0, StringTable.GetString(423290), 0, he)
                             Else
                                 ReportPrinter.ApplyTabStops(rulers(2), he)
-                                ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, he)
-                                ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, km.CLAlphaStr + StringTable.GetString(912713), 0, km.CLAlphaStr + StringTable.GetString(912713), 0, he)
-                                ReportPrinter.Invoke("", 0, StringTable.GetString(220365), 0, StringTable.GetString(220365), 0, StringTable.GetString(215447), 0, StringTable.GetString(215447), 0, StringTable.GetString(215447), 0, he)
-                                ReportPrinter.Invoke(km.GroupName, 0, StringTable.GetString(1085527), 0, StringTable.GetString(1019260), 0, StringTable.GetString(423290), 0, StringTable.GetString(423290), 0, StringTable.GetString(423290), 0, he)
+                                ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, he)
+                                ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, km.CLAlphaStr + StringTable.GetString(912713), 0, km.CLAlphaStr + StringTable.GetString(912713), 0, he)
+                                ReportPrinter.WriteRow("", 0, StringTable.GetString(220365), 0, StringTable.GetString(220365), 0, StringTable.GetString(215447), 0, StringTable.GetString(215447), 0, StringTable.GetString(215447), 0, he)
+                                ReportPrinter.WriteRow(km.GroupName, 0, StringTable.GetString(1085527), 0, StringTable.GetString(1019260), 0, StringTable.GetString(423290), 0, StringTable.GetString(423290), 0, StringTable.GetString(423290), 0, he)
                             End If
                             ReportPrinter.ApplyFormatting(he, 0, 0)
                             headerShown = 1
@@ -555,7 +555,7 @@ Partial Module ReportWriter3
                         cells(colOffset + 3) = ValueFormatter.FormatValue(timeValue, km.FmtTime)
                         cells(colOffset + 4) = ValueFormatter.FormatValue(lowerLimit, km.FmtTime)
                         cells(colOffset + 5) = ValueFormatter.FormatValue(upperLimit, km.FmtTime)
-                        ReportPrinter.Invoke(cells(1), 0, cells(2), km.Dbl, cells(3), km.Dbl, cells(4), km.Dbl, cells(5), km.Dbl, cells(6), km.Dbl, he)
+                        ReportPrinter.WriteRow(cells(1), 0, cells(2), km.Dbl, cells(3), km.Dbl, cells(4), km.Dbl, cells(5), km.Dbl, cells(6), km.Dbl, he)
                         If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit Then
                             headerShown = 0
                         End If
@@ -594,9 +594,9 @@ Partial Module ReportWriter3
                             ReDim cells(8)
                             ReportPrinter.ApplyTabStops(rulers(11), he)
                             If km.NumGroups = 1 Then
-                                ReportPrinter.Invoke("", 0, StringTable.GetString(802546), 0, StringTable.GetString(128886), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, "", 0, he)
-                                ReportPrinter.Invoke(StringTable.GetString(1084541), 0, StringTable.GetString(912726), 0, StringTable.GetString(340974), 0, km.CLAlphaStr + StringTable.GetString(912713), 0, km.CLAlphaStr + StringTable.GetString(912713), 0, StringTable.GetString(985623), 0, he)
-                                ReportPrinter.Invoke(StringTable.GetString(1084552), 0, StringTable.GetString(1085648), 0, StringTable.GetString(1085657), 0, StringTable.GetString(1085672), 0, StringTable.GetString(1085672), 0, StringTable.GetString(884549), 0, he)
+                                ReportPrinter.WriteRow("", 0, StringTable.GetString(802546), 0, StringTable.GetString(128886), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, "", 0, he)
+                                ReportPrinter.WriteRow(StringTable.GetString(1084541), 0, StringTable.GetString(912726), 0, StringTable.GetString(340974), 0, km.CLAlphaStr + StringTable.GetString(912713), 0, km.CLAlphaStr + StringTable.GetString(912713), 0, StringTable.GetString(985623), 0, he)
+                                ReportPrinter.WriteRow(StringTable.GetString(1084552), 0, StringTable.GetString(1085648), 0, StringTable.GetString(1085657), 0, StringTable.GetString(1085672), 0, StringTable.GetString(1085672), 0, StringTable.GetString(884549), 0, he)
                             Else
                                 ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(802546), 0, StringTable.GetString(128886), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, "", 0, he)
                                 ReportPrinter.WriteRow("", 0, StringTable.GetString(1084541), 0, StringTable.GetString(912726), 0, StringTable.GetString(340974), 0, km.CLAlphaStr + StringTable.GetString(912713), 0, km.CLAlphaStr + StringTable.GetString(912713), 0, StringTable.GetString(985623), 0, he)
@@ -660,10 +660,10 @@ Partial Module ReportWriter3
                                 End If
                             End If
                         Next rowNo
-                        ' With one group there is no label column, so six cells go through Invoke.
+                        ' With one group there is no label column, so six cells go through WriteRow.
                         ' With several groups, WriteRow adds the group label in front.
                         If km.NumGroups = 1 Then
-                            ReportPrinter.Invoke(cells(1), 0, cells(2), km.Dbl, cells(3), km.Dbl, cells(4), km.Dbl, cells(5), km.Dbl, cells(6), km.Dbl, he)
+                            ReportPrinter.WriteRow(cells(1), 0, cells(2), km.Dbl, cells(3), km.Dbl, cells(4), km.Dbl, cells(5), km.Dbl, cells(6), km.Dbl, he)
                         Else
                             ReportPrinter.WriteRow(km.GroupLabels(groupIndex), 0, cells(1), 0, cells(2), km.Dbl, cells(3), km.Dbl, cells(4), km.Dbl, cells(5), km.Dbl, cells(6), km.Dbl, he)
                         End If
@@ -801,12 +801,12 @@ Partial Module ReportWriter3
                                 ' written.
                                 If Len(lineParts(0) & lineParts(1) & lineParts(2) & lineParts(3) & lineParts(4)) > 0 Then
                                     If km.NumGroups = 1 Then
-                                        ReportPrinter.Invoke(words1(lineNo), 0, words2(lineNo), 0, words3(lineNo), 0, words4(lineNo), 0, words5(lineNo), 0, he)
+                                        ReportPrinter.WriteRow(words1(lineNo), 0, words2(lineNo), 0, words3(lineNo), 0, words4(lineNo), 0, words5(lineNo), 0, he)
                                     Else
                                         ' With several groups, the group name goes on the last
                                         ' heading line, above the label column.
                                         If lineNo = lineCount Then groupTitle = km.GroupName Else groupTitle = ""
-                                        ReportPrinter.Invoke(groupTitle, 0, words1(lineNo), 0, words2(lineNo), 0, words3(lineNo), 0, words4(lineNo), 0, words5(lineNo), 0, he)
+                                        ReportPrinter.WriteRow(groupTitle, 0, words1(lineNo), 0, words2(lineNo), 0, words3(lineNo), 0, words4(lineNo), 0, words5(lineNo), 0, he)
                                     End If
                                 End If
                             Next
@@ -823,9 +823,9 @@ Partial Module ReportWriter3
                         cells(4) = ValueFormatter.FormatValue(km.HRCLL(groupIndex, relTimeNo), km.FmtPct)
                         cells(5) = ValueFormatter.FormatValue(km.HRCLU(groupIndex, relTimeNo), km.FmtPct)
                         If km.NumGroups = 1 Then
-                            ReportPrinter.Invoke(cells(1), km.Dbl, cells(2), km.Dbl, cells(3), km.Dbl, cells(4), km.Dbl, cells(5), km.Dbl, he)
+                            ReportPrinter.WriteRow(cells(1), km.Dbl, cells(2), km.Dbl, cells(3), km.Dbl, cells(4), km.Dbl, cells(5), km.Dbl, he)
                         Else
-                            ReportPrinter.Invoke(km.GroupLabels(groupIndex), 0, cells(1), km.Dbl, cells(2), km.Dbl, cells(3), km.Dbl, cells(4), km.Dbl, cells(5), km.Dbl, he)
+                            ReportPrinter.WriteRow(km.GroupLabels(groupIndex), 0, cells(1), km.Dbl, cells(2), km.Dbl, cells(3), km.Dbl, cells(4), km.Dbl, cells(5), km.Dbl, he)
                         End If
                         ' After the last group at each time, a blank line separates the sets. If
                         ' the position is past PageLimit, the header is reset instead.
@@ -915,11 +915,11 @@ Partial Module ReportWriter3
                                 ReportPrinter.ApplyTabStops(rulers(14), he)
                                 ReportPrinter.ApplyFormatting(he, 1, 1)
                                 ReportPrinter.WriteSectionTitle(StringTable.GetString(860273), 0, he)
-                                ReportPrinter.Invoke("", 0, StringTable.GetString(1085894), 0, "", 0, "", 0, "", 0, "", 0, he)
-                                ReportPrinter.Invoke("", 0, StringTable.GetString(1085903), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, StringTable.GetString(843027), 0, StringTable.GetString(843027), 0, he)
-                                ReportPrinter.Invoke("", 0, StringTable.GetString(912726), 0, clLabel, 0, clLabel, 0, StringTable.GetString(912726), 0, StringTable.GetString(912726), 0, he)
-                                ReportPrinter.Invoke("", 0, StringTable.GetString(824648), 0, StringTable.GetString(352751), 0, StringTable.GetString(352751), 0, StringTable.GetString(824648), 0, StringTable.GetString(824648), 0, he)
-                                ReportPrinter.Invoke(StringTable.GetString(26420), 0, StringTable.GetString(1086030), 0, StringTable.GetString(1086039), 0, StringTable.GetString(1086039), 0, StringTable.GetString(340963), 0, StringTable.GetString(684523), 0, he)
+                                ReportPrinter.WriteRow("", 0, StringTable.GetString(1085894), 0, "", 0, "", 0, "", 0, "", 0, he)
+                                ReportPrinter.WriteRow("", 0, StringTable.GetString(1085903), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, StringTable.GetString(843027), 0, StringTable.GetString(843027), 0, he)
+                                ReportPrinter.WriteRow("", 0, StringTable.GetString(912726), 0, clLabel, 0, clLabel, 0, StringTable.GetString(912726), 0, StringTable.GetString(912726), 0, he)
+                                ReportPrinter.WriteRow("", 0, StringTable.GetString(824648), 0, StringTable.GetString(352751), 0, StringTable.GetString(352751), 0, StringTable.GetString(824648), 0, StringTable.GetString(824648), 0, he)
+                                ReportPrinter.WriteRow(StringTable.GetString(26420), 0, StringTable.GetString(1086030), 0, StringTable.GetString(1086039), 0, StringTable.GetString(1086039), 0, StringTable.GetString(340963), 0, StringTable.GetString(684523), 0, he)
                                 ReportPrinter.ApplyFormatting(he, 0, 0)
                             End If
                             ReDim cells(7)

@@ -692,17 +692,17 @@ Module RowPredictor
 
             Select Case style
                Case 1        'heading
-                  ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, (model.ConfLevelStr & StringTable.GetString(912599)), 0, (model.ConfLevelStr & StringTable.GetString(912614)), 0, he)
-                  ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, StringTable.GetString(906141), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, he)
-                  ReportPrinter.Invoke(StringTable.GetString(553675), 0, model.Mdl.VLab(model.YPos), 0, model.Mdl.VLab(model.YPos), 0, StringTable.GetString(568862), 0, StringTable.GetString(797841), 0, StringTable.GetString(797841), 0, he)
+                  ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, (model.ConfLevelStr & StringTable.GetString(912599)), 0, (model.ConfLevelStr & StringTable.GetString(912614)), 0, he)
+                  ReportPrinter.WriteRow("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, StringTable.GetString(906141), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, he)
+                  ReportPrinter.WriteRow(StringTable.GetString(553675), 0, model.Mdl.VLab(model.YPos), 0, model.Mdl.VLab(model.YPos), 0, StringTable.GetString(568862), 0, StringTable.GetString(797841), 0, StringTable.GetString(797841), 0, he)
                Case 2        'heading
-                  ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, (model.ConfLevelStr & StringTable.GetString(912599)), 0, (model.ConfLevelStr & StringTable.GetString(912614)), 0, he)
-                  ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, StringTable.GetString(906141), 0, StringTable.GetString(906158), 0, StringTable.GetString(906158), 0, he)
-                  ReportPrinter.Invoke(StringTable.GetString(553675), 0, model.Mdl.VLab(model.YPos), 0, model.Mdl.VLab(model.YPos), 0, StringTable.GetString(568862), 0, StringTable.GetString(863793), 0, StringTable.GetString(863793), 0, he)
+                  ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, (model.ConfLevelStr & StringTable.GetString(912599)), 0, (model.ConfLevelStr & StringTable.GetString(912614)), 0, he)
+                  ReportPrinter.WriteRow("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, StringTable.GetString(906141), 0, StringTable.GetString(906158), 0, StringTable.GetString(906158), 0, he)
+                  ReportPrinter.WriteRow(StringTable.GetString(553675), 0, model.Mdl.VLab(model.YPos), 0, model.Mdl.VLab(model.YPos), 0, StringTable.GetString(568862), 0, StringTable.GetString(863793), 0, StringTable.GetString(863793), 0, he)
                Case 3
-                  ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, StringTable.GetString(100909), 0, "", 0, he)
-                  ReportPrinter.Invoke("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, "", 0, StringTable.GetString(804509), 0, "", 0, he)
-                  ReportPrinter.Invoke(StringTable.GetString(553675), 0, model.Mdl.VLab(model.YPos), 0, model.Mdl.VLab(model.YPos), 0, StringTable.GetString(57007), 0, StringTable.GetString(340974), 0, "", 0, he)
+                  ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, StringTable.GetString(100909), 0, "", 0, he)
+                  ReportPrinter.WriteRow("", 0, StringTable.GetString(804620), 0, StringTable.GetString(568862), 0, "", 0, StringTable.GetString(804509), 0, "", 0, he)
+                  ReportPrinter.WriteRow(StringTable.GetString(553675), 0, model.Mdl.VLab(model.YPos), 0, model.Mdl.VLab(model.YPos), 0, StringTable.GetString(57007), 0, StringTable.GetString(340974), 0, "", 0, he)
 
             End Select
             ReportPrinter.ApplyFormatting(he, 0, 0)
@@ -725,9 +725,9 @@ Module RowPredictor
             ReportPrinter.WriteSectionTitle(labels(3), 0, he)
             ReportPrinter.ApplyTabStops(rulers(7), he)
             ReportPrinter.ApplyFormatting(he, 1, 0)
-            ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(201726), 0, StringTable.GetString(128886), 0, labels(44), 0, labels(45), 0, labels(47), 0, he)
+            ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(201726), 0, StringTable.GetString(128886), 0, labels(44), 0, labels(45), 0, labels(47), 0, he)
             ReportPrinter.ApplyFormatting(he, 1, 1)
-            ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(821983), 0, StringTable.GetString(340974), 0, model.ConfLevelStr & StringTable.GetString(909678) & labels(46), 0, model.ConfLevelStr & StringTable.GetString(909678) & labels(46), 0, StringTable.GetString(821983), 0, he)
+            ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(821983), 0, StringTable.GetString(340974), 0, model.ConfLevelStr & StringTable.GetString(909678) & labels(46), 0, model.ConfLevelStr & StringTable.GetString(909678) & labels(46), 0, StringTable.GetString(821983), 0, he)
             ReportPrinter.ApplyFormatting(he, 0, 0)
          Case 10
             he.TitleRuler = rulers(6).Clone
@@ -737,7 +737,7 @@ Module RowPredictor
             ReportPrinter.WriteSectionTitle(labels(6), 0, he)
             ReportPrinter.ApplyTabStops(rulers(23), he)
             ReportPrinter.WriteCells("", 0, "", 0, "", 0, StringTable.GetString(128886), 0, he)
-            ReportPrinter.Invoke(StringTable.GetString(340341), 0, labels(9), 0, labels(18), 0, labels(20), 0, labels(168), 0, labels(169), 0, he)
+            ReportPrinter.WriteRow(StringTable.GetString(340341), 0, labels(9), 0, labels(18), 0, labels(20), 0, labels(168), 0, labels(169), 0, he)
             ReportPrinter.ApplyFormatting(he, 0, 0)
          Case 11
             he.TitleRuler = rulers(6).Clone
@@ -756,8 +756,8 @@ Module RowPredictor
             ReportPrinter.ApplyFormatting(he, 1, 1)
             ReportPrinter.WriteSectionTitle(StringTable.GetString(1169276), 0, he)
             ReportPrinter.ApplyTabStops(rulers(10), he)
-            ReportPrinter.Invoke("", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, he)
-            ReportPrinter.Invoke(StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, he)
+            ReportPrinter.WriteRow("", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, he)
+            ReportPrinter.WriteRow(StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, he)
             ReportPrinter.ApplyFormatting(he, 0, 0)
          Case 13
             he.TitleRuler = rulers(6).Clone
@@ -765,8 +765,8 @@ Module RowPredictor
             ReportPrinter.ApplyFormatting(he, 1, 1)
             ReportPrinter.WriteSectionTitle(StringTable.GetString(1169381), 0, he)
             ReportPrinter.ApplyTabStops(rulers(10), he)
-            ReportPrinter.Invoke("", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, he)
-            ReportPrinter.Invoke(StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, he)
+            ReportPrinter.WriteRow("", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, "", 0, StringTable.GetString(953777), 0, he)
+            ReportPrinter.WriteRow(StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, StringTable.GetString(823072), 0, StringTable.GetString(201047), 0, he)
             ReportPrinter.ApplyFormatting(he, 0, 0)
          Case 14
             he.TitleRuler = rulers(13).Clone

@@ -10,7 +10,7 @@ Partial Friend NotInheritable Class SampleStatistics
         ReportPrinter.WriteSectionTitle(_labels(34), 0, ReportTable)
         ReportPrinter.ApplyTabStops(Rulers(3), ReportTable)
         ReportPrinter.ApplyFormatting(ReportTable, 1, 1)
-        ReportPrinter.Invoke("", 0, _labels(35), 0, _labels(36), 0, _labels(37), 0, _labels(24), 0, ReportTable)
+        ReportPrinter.WriteRow("", 0, _labels(35), 0, _labels(36), 0, _labels(37), 0, _labels(24), 0, ReportTable)
         ReportPrinter.ApplyTabStops(Rulers(2), ReportTable)
         ReportPrinter.WriteRow(_labels(24), 0, _labels(22), 0, StringTable.GetString(387208), 0, _labels(38), 0, _labels(22), 0, StringTable.GetString(387208), 0, _labels(38), 0, StringTable.GetString(1309353), 0, _labels(38), 0, _labels(39), 0, ReportTable)
         ReportPrinter.ApplyFormatting(ReportTable, 0, 0)

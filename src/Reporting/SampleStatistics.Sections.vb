@@ -64,7 +64,7 @@ Partial Friend NotInheritable Class SampleStatistics
                 ReportPrinter.ApplyFormatting(ReportTable, 1, 1)
                 ReportPrinter.WriteSectionTitle(_labels(44), 0, ReportTable)
                 ReportPrinter.ApplyTabStops(Rulers(7), ReportTable)
-                ReportPrinter.Invoke("", 0, idNames(1), 0, idNames(2), 0, _labels(45), 0, _labels(46), 0, ReportTable)
+                ReportPrinter.WriteRow("", 0, idNames(1), 0, idNames(2), 0, _labels(45), 0, _labels(46), 0, ReportTable)
                 ReportPrinter.ApplyFormatting(ReportTable, 0, 0)
                 NeedsNewSection = 0
             End If
@@ -76,7 +76,7 @@ Partial Friend NotInheritable Class SampleStatistics
                 End If
             Next
             listed += 1
-            ReportPrinter.Invoke(row, 0, cells(1), 0, cells(2), 0, RowRanks(row), 0, MissingVariables(row), 0, ReportTable)
+            ReportPrinter.WriteRow(row, 0, cells(1), 0, cells(2), 0, RowRanks(row), 0, MissingVariables(row), 0, ReportTable)
             If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit Then NeedsNewSection = 1
         Next
         ReportPrinter.WriteBlankLine(ReportTable)

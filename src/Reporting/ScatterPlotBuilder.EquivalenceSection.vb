@@ -21,16 +21,16 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
 
         ReportPrinter.WriteBlankLine(HeData)
 
-        ReportPrinter.Invoke("", 0, StringTable.GetString(84070), 0, _
+        ReportPrinter.WriteRow("", 0, StringTable.GetString(84070), 0, _
             StringTable.GetString(416322) & OutputPath, 0, _
             StringTable.GetString(416393) & OutputPath, 0, _
             StringTable.GetString(84133), 0, StringTable.GetString(962683), 0, HeData)
 
-        ReportPrinter.Invoke("", 0, StringTable.GetString(962660), 0, _
+        ReportPrinter.WriteRow("", 0, StringTable.GetString(962660), 0, _
             StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, _
             StringTable.GetString(962660), 0, StringTable.GetString(962660), 0, HeData)
 
-        ReportPrinter.Invoke(StringTable.GetString(869722), 0, StringTable.GetString(823061), 0, _
+        ReportPrinter.WriteRow(StringTable.GetString(869722), 0, StringTable.GetString(823061), 0, _
             StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, _
             StringTable.GetString(823061), 0, _defaultLabel, 0, HeData)
 
@@ -68,7 +68,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
             TieCount = 0
         End If
 
-        ReportPrinter.Invoke(_cellValues(1), 0, _cellValues(2), 0, _cellValues(3), 0, _
+        ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), 0, _cellValues(3), 0, _
             _cellValues(4), Offset2, _cellValues(5), Offset2, _cellValues(6), Offset2, HeData)
 
         ' The array is reused without reallocation, so all six cells are overwritten here.
@@ -94,7 +94,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
             IterationCount = 0
         End If
 
-        ReportPrinter.Invoke(_cellValues(1), 0, _cellValues(2), 0, _cellValues(3), 0, _
+        ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), 0, _cellValues(3), 0, _
             _cellValues(4), Offset2, _cellValues(5), Offset2, _cellValues(6), Offset2, HeData)
 
         ' Example: 12 subjects in each column gives (1/12 + 1/12) / 4 = 1/24.
@@ -168,7 +168,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
             End If
         End If
 
-        ReportPrinter.Invoke(_cellValues(1), 0, _cellValues(2), 0, _cellValues(3), 0, _
+        ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), 0, _cellValues(3), 0, _
             _cellValues(4), Offset2, _cellValues(5), Offset2, _cellValues(6), Offset2, HeData)
 
         ' The explanatory tables appear only when both ColumnMeasure counts are positive and Chi

@@ -53,15 +53,15 @@ Namespace Reporting
             Call ReportPrinter.SetRulerSixTabStops(_rulers(8), 7, 0.5, 2, 2.9, 3.9, 4.8, 5.9, 6.8, 0, 0, 0, 0, 0, 0, 0)
             Call ReportPrinter.ApplyTabStops(_rulers(8), HeData)
             Call ReportPrinter.ApplyFormatting(HeData, 1, 0)
-            Call ReportPrinter.Invoke("", 0, StringTable.GetString(968199), 0, StringTable.GetString(799926), 0, StringTable.GetString(204463), 0, StringTable.GetString(670495), 0, HeData)
+            Call ReportPrinter.WriteRow("", 0, StringTable.GetString(968199), 0, StringTable.GetString(799926), 0, StringTable.GetString(204463), 0, StringTable.GetString(670495), 0, HeData)
             Call ReportPrinter.ApplyFormatting(HeData, 1, 1)
-            Call ReportPrinter.Invoke(StringTable.GetString(968210), 0, StringTable.GetString(798039), 0, StringTable.GetString(968227), 0, StringTable.GetString(796493), 0, StringTable.GetString(796493), 0, HeData)
+            Call ReportPrinter.WriteRow(StringTable.GetString(968210), 0, StringTable.GetString(798039), 0, StringTable.GetString(968227), 0, StringTable.GetString(796493), 0, StringTable.GetString(796493), 0, HeData)
 
             'CREATE REPORT
             Call ReportPrinter.ApplyFormatting(HeData, 0, 0)
-            Call ReportPrinter.Invoke(MannWhitneyPrimary.VarName(1) & StringTable.GetString(233980) & MannWhitneyPrimary.VarName(2), 0, MannWhitneyPrimary.U(2), Offset2, MannWhitneyPrimary.SumRanks(2), Offset2, MannWhitneyPrimary.Wnmean(2), Offset2, MannWhitneyPrimary.wnsigma, Offset2, HeData)
+            Call ReportPrinter.WriteRow(MannWhitneyPrimary.VarName(1) & StringTable.GetString(233980) & MannWhitneyPrimary.VarName(2), 0, MannWhitneyPrimary.U(2), Offset2, MannWhitneyPrimary.SumRanks(2), Offset2, MannWhitneyPrimary.Wnmean(2), Offset2, MannWhitneyPrimary.wnsigma, Offset2, HeData)
 
-            Call ReportPrinter.Invoke(MannWhitneyPrimary.VarName(2) & StringTable.GetString(233980) & MannWhitneyPrimary.VarName(1), 0, MannWhitneyPrimary.U(1), Offset2, MannWhitneyPrimary.SumRanks(1), Offset2, MannWhitneyPrimary.Wnmean(1), Offset2, MannWhitneyPrimary.wnsigma, Offset2, HeData)
+            Call ReportPrinter.WriteRow(MannWhitneyPrimary.VarName(2) & StringTable.GetString(233980) & MannWhitneyPrimary.VarName(1), 0, MannWhitneyPrimary.U(1), Offset2, MannWhitneyPrimary.SumRanks(1), Offset2, MannWhitneyPrimary.Wnmean(1), Offset2, MannWhitneyPrimary.wnsigma, Offset2, HeData)
 
             Call ReportPrinter.WriteBlankLine(HeData)
 
@@ -76,16 +76,16 @@ Namespace Reporting
             Select Case Mode
                 Case 145
                     Call ReportPrinter.WriteBlankLine(HeData)
-                    Call ReportPrinter.Invoke("", 0, StringTable.GetString(797597), 0, "", 0, StringTable.GetString(968350), 0, StringTable.GetString(796544), 0, HeData)
-                    Call ReportPrinter.Invoke(StringTable.GetString(869722), 0, StringTable.GetString(968361), 0, StringTable.GetString(797137), 0, StringTable.GetString(799963), 0, _defaultLabel, 0, HeData)
+                    Call ReportPrinter.WriteRow("", 0, StringTable.GetString(797597), 0, "", 0, StringTable.GetString(968350), 0, StringTable.GetString(796544), 0, HeData)
+                    Call ReportPrinter.WriteRow(StringTable.GetString(869722), 0, StringTable.GetString(968361), 0, StringTable.GetString(797137), 0, StringTable.GetString(799963), 0, _defaultLabel, 0, HeData)
                 Case 415
-                    Call ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, StringTable.GetString(962683), 0, HeData)
-                    Call ReportPrinter.Invoke("", 0, StringTable.GetString(797597), 0, "", 0, StringTable.GetString(968350), 0, StringTable.GetString(962017), 0, HeData)
-                    Call ReportPrinter.Invoke(StringTable.GetString(869722), 0, StringTable.GetString(968361), 0, StringTable.GetString(797137), 0, StringTable.GetString(799963), 0, _defaultLabel, 0, HeData)
+                    Call ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, StringTable.GetString(962683), 0, HeData)
+                    Call ReportPrinter.WriteRow("", 0, StringTable.GetString(797597), 0, "", 0, StringTable.GetString(968350), 0, StringTable.GetString(962017), 0, HeData)
+                    Call ReportPrinter.WriteRow(StringTable.GetString(869722), 0, StringTable.GetString(968361), 0, StringTable.GetString(797137), 0, StringTable.GetString(799963), 0, _defaultLabel, 0, HeData)
                 Case 416
-                    Call ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, StringTable.GetString(962683), 0, HeData)
-                    Call ReportPrinter.Invoke("", 0, StringTable.GetString(797597), 0, "", 0, StringTable.GetString(968350), 0, StringTable.GetString(962322), 0, HeData)
-                    Call ReportPrinter.Invoke(StringTable.GetString(869722), 0, StringTable.GetString(968361), 0, StringTable.GetString(797137), 0, StringTable.GetString(799963), 0, _defaultLabel, 0, HeData)
+                    Call ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, StringTable.GetString(962683), 0, HeData)
+                    Call ReportPrinter.WriteRow("", 0, StringTable.GetString(797597), 0, "", 0, StringTable.GetString(968350), 0, StringTable.GetString(962322), 0, HeData)
+                    Call ReportPrinter.WriteRow(StringTable.GetString(869722), 0, StringTable.GetString(968361), 0, StringTable.GetString(797137), 0, StringTable.GetString(799963), 0, _defaultLabel, 0, HeData)
             End Select
 
             Call ReportPrinter.ApplyFormatting(HeData, 0, 0)
@@ -158,7 +158,7 @@ Namespace Reporting
                 End If
                 ' The method label (cell 2) goes in the first column and the test name (cell 1) in
                 ' the second. The normal and corrected rows use the same order.
-                Call ReportPrinter.Invoke(_cellValues(2), 0, _cellValues(1), 0, _cellValues(3), 0, _cellValues(4), 0, _cellValues(5), 0, HeData)
+                Call ReportPrinter.WriteRow(_cellValues(2), 0, _cellValues(1), 0, _cellValues(3), 0, _cellValues(4), 0, _cellValues(5), 0, HeData)
             End If
 
             If (FooterOffset) Then
@@ -183,7 +183,7 @@ Namespace Reporting
                 Else
                     _cellValues(5) = StringTable.GetString(199621)
                 End If
-                Call ReportPrinter.Invoke(_cellValues(2), 0, _cellValues(1), 0, _cellValues(3), 0, _cellValues(4), 0, _cellValues(5), 0, HeData)
+                Call ReportPrinter.WriteRow(_cellValues(2), 0, _cellValues(1), 0, _cellValues(3), 0, _cellValues(4), 0, _cellValues(5), 0, HeData)
             End If
 
             If (PageCount) Then
@@ -215,7 +215,7 @@ Namespace Reporting
                 Else
                     _cellValues(5) = StringTable.GetString(199621)
                 End If
-                Call ReportPrinter.Invoke(_cellValues(2), 0, _cellValues(1), 0, _cellValues(3), 0, _cellValues(4), 0, _cellValues(5), 0, HeData)
+                Call ReportPrinter.WriteRow(_cellValues(2), 0, _cellValues(1), 0, _cellValues(3), 0, _cellValues(4), 0, _cellValues(5), 0, HeData)
             End If
 
             Call ReportPrinter.WriteBlankLine(HeData)

@@ -35,21 +35,21 @@ Namespace Reporting
             'Execute the TextClear Command
             ReportPrinter.WriteBlankLine(HeData)
 
-            ReportPrinter.Invoke("", 0, _
+            ReportPrinter.WriteRow("", 0, _
                StringTable.GetString(84070), 0, _
                StringTable.GetString(416322) & OutputPath, 0, _
                StringTable.GetString(416393) & OutputPath, 0, _
                StringTable.GetString(84133), 0, _
                StringTable.GetString(962683), 0, HeData)
 
-            ReportPrinter.Invoke("", 0, _
+            ReportPrinter.WriteRow("", 0, _
                StringTable.GetString(962660), 0, _
                StringTable.GetString(840363), 0, _
                StringTable.GetString(840363), 0, _
                StringTable.GetString(962660), 0, _
                StringTable.GetString(962660), 0, HeData)
 
-            ReportPrinter.Invoke(StringTable.GetString(869722), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, _defaultLabel, 0, HeData)
+            ReportPrinter.WriteRow(StringTable.GetString(869722), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, _defaultLabel, 0, HeData)
 
             ReportPrinter.ApplyFormatting(HeData, 0, 0)
 
@@ -85,7 +85,7 @@ Namespace Reporting
                 TieCount = 0
             End If
             ' Only the last three cells take the Offset2 offset. The first three use zero.
-            ReportPrinter.Invoke(_cellValues(1), 0, _cellValues(2), 0, _cellValues(3), 0, _cellValues(4), Offset2, _cellValues(5), Offset2, _cellValues(6), Offset2, HeData)
+            ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), 0, _cellValues(3), 0, _cellValues(4), Offset2, _cellValues(5), Offset2, _cellValues(6), Offset2, HeData)
 
             'Display Second Column Row
             _cellValues(1) = StringTable.GetString(972302)
@@ -102,7 +102,7 @@ Namespace Reporting
                 _cellValues(6) = StringTable.GetString(199621)
                 IterationCount = 0
             End If
-            ReportPrinter.Invoke(_cellValues(1), 0, _cellValues(2), 0, _cellValues(3), 0, _cellValues(4), Offset2, _cellValues(5), Offset2, _cellValues(6), Offset2, HeData)
+            ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), 0, _cellValues(3), 0, _cellValues(4), Offset2, _cellValues(5), Offset2, _cellValues(6), Offset2, HeData)
 
             'Text Command for Fix Show Terms In New Line
             Dim InputString(4) As String

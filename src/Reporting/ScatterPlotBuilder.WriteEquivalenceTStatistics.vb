@@ -48,7 +48,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
 
 		Epsilon = System.Math.Abs(NormalDistribution.TQuantile(_currentValue, SecondSample.Threshold))
 
-		' Index 0 is never filled. The cell numbers do not match printed column order. The Invoke
+		' Index 0 is never filled. The cell numbers do not match printed column order. The WriteRow
 		' call below decides the order.
 		ReDim _cellValues(8)
 		_cellValues(1) = ValueFormatter.FormatValue(ZScore, FileName) & StringTable.GetString(966088) & _columns(2).Label & StringTable.GetString(973951) & _columns(1).Label & StringTable.GetString(966081) & ValueFormatter.FormatValue(Sigma, FileName)

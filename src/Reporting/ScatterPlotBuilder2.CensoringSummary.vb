@@ -16,8 +16,8 @@ Namespace Reporting
             ReportPrinter.WriteSectionTitle(Labels2(88), 0, _reportTable)
             ReportPrinter.ApplyTabStops(Rulers(8), _reportTable)
             ReportPrinter.ApplyFormatting(_reportTable, 1, 1)
-            ReportPrinter.Invoke(Labels2(3), 0, "", 0, "", 0, _variableNames(1), 0, _variableNames(1), 0, _reportTable)
-            ReportPrinter.Invoke(Labels2(4), 0, StringTable.GetString(143770), 0, Labels2(5), 0, Labels2(6), 0, Labels2(7), 0, _reportTable)
+            ReportPrinter.WriteRow(Labels2(3), 0, "", 0, "", 0, _variableNames(1), 0, _variableNames(1), 0, _reportTable)
+            ReportPrinter.WriteRow(Labels2(4), 0, StringTable.GetString(143770), 0, Labels2(5), 0, Labels2(6), 0, Labels2(7), 0, _reportTable)
             ' The header rows above use formatting 1,1, and the data rows below switch to 0,0.
             ReportPrinter.ApplyFormatting(_reportTable, 0, 0)
             ReportPrinter.WriteCells(StringTable.GetString(1172386), 0, CensorSettings.NumRowsMissing, ColumnWidth, _reportTable)
@@ -25,25 +25,25 @@ Namespace Reporting
             ' The time range is printed only when the summed count is positive. With a zero sum,
             ' the row carries just the label, row count and sum.
             If CensorSettings.SumFailedCount > 0 Then
-                ReportPrinter.Invoke(Labels2(9), 0, CensorSettings.NumRowsFail, 0, CensorSettings.SumFailedCount, ColumnWidth, ValueFormatter.FormatValue(CensorSettings.TMinFail, DataName), ColumnWidth, ValueFormatter.FormatValue(CensorSettings.TMaxFail, DataName), ColumnWidth, _reportTable)
+                ReportPrinter.WriteRow(Labels2(9), 0, CensorSettings.NumRowsFail, 0, CensorSettings.SumFailedCount, ColumnWidth, ValueFormatter.FormatValue(CensorSettings.TMinFail, DataName), ColumnWidth, ValueFormatter.FormatValue(CensorSettings.TMaxFail, DataName), ColumnWidth, _reportTable)
             Else
                 ReportPrinter.WriteCells(Labels2(9), 0, CensorSettings.NumRowsFail, 0, CensorSettings.SumFailedCount, ColumnWidth, _reportTable)
             End If
 
             If CensorSettings.SumCensorCount > 0 Then
-                ReportPrinter.Invoke(Labels2(19), 0, CensorSettings.NumRowsCensor, ColumnWidth, CensorSettings.SumCensorCount, ColumnWidth, ValueFormatter.FormatValue(CensorSettings.TMinCensor, DataName), ColumnWidth, ValueFormatter.FormatValue(CensorSettings.TMaxCensor, DataName), ColumnWidth, _reportTable)
+                ReportPrinter.WriteRow(Labels2(19), 0, CensorSettings.NumRowsCensor, ColumnWidth, CensorSettings.SumCensorCount, ColumnWidth, ValueFormatter.FormatValue(CensorSettings.TMinCensor, DataName), ColumnWidth, ValueFormatter.FormatValue(CensorSettings.TMaxCensor, DataName), ColumnWidth, _reportTable)
             Else
                 ReportPrinter.WriteCells(Labels2(19), 0, CensorSettings.NumRowsCensor, ColumnWidth, CensorSettings.SumCensorCount, ColumnWidth, _reportTable)
             End If
 
             If CensorSettings.SumLeftCensorCount > 0 Then
-                ReportPrinter.Invoke(Labels2(18), 0, CensorSettings.NumLeftCensorRows, ColumnWidth, CensorSettings.SumLeftCensorCount, ColumnWidth, ValueFormatter.FormatValue(CensorSettings.TMinLCensor, DataName), ColumnWidth, ValueFormatter.FormatValue(CensorSettings.TMaxLCensor, DataName), ColumnWidth, _reportTable)
+                ReportPrinter.WriteRow(Labels2(18), 0, CensorSettings.NumLeftCensorRows, ColumnWidth, CensorSettings.SumLeftCensorCount, ColumnWidth, ValueFormatter.FormatValue(CensorSettings.TMinLCensor, DataName), ColumnWidth, ValueFormatter.FormatValue(CensorSettings.TMaxLCensor, DataName), ColumnWidth, _reportTable)
             Else
                 ReportPrinter.WriteCells(Labels2(18), 0, CensorSettings.NumLeftCensorRows, ColumnWidth, CensorSettings.SumLeftCensorCount, ColumnWidth, _reportTable)
             End If
 
             If CensorSettings.SumIntCensorCount > 0 Then
-                ReportPrinter.Invoke(Labels2(20), 0, CensorSettings.NumIntCensorRows, ColumnWidth, CensorSettings.SumIntCensorCount, ColumnWidth, ValueFormatter.FormatValue(CensorSettings.TMinICensor, DataName), ColumnWidth, ValueFormatter.FormatValue(CensorSettings.TMaxICensor, DataName), ColumnWidth, _reportTable)
+                ReportPrinter.WriteRow(Labels2(20), 0, CensorSettings.NumIntCensorRows, ColumnWidth, CensorSettings.SumIntCensorCount, ColumnWidth, ValueFormatter.FormatValue(CensorSettings.TMinICensor, DataName), ColumnWidth, ValueFormatter.FormatValue(CensorSettings.TMaxICensor, DataName), ColumnWidth, _reportTable)
             Else
                 ReportPrinter.WriteCells(Labels2(20), 0, CensorSettings.NumIntCensorRows, ColumnWidth, CensorSettings.SumIntCensorCount, ColumnWidth, _reportTable)
             End If
@@ -51,7 +51,7 @@ Namespace Reporting
             ' Grand totals add the failed, right-, left- and interval-censored figures, and
             ' missing rows are left out. For example, 3 failed + 2 right + 1 left + 0 interval
             ' rows gives 6.
-            ReportPrinter.Invoke(Labels2(11), 0, CensorSettings.NumRowsCensor + CensorSettings.NumRowsFail + CensorSettings.NumIntCensorRows + CensorSettings.NumLeftCensorRows, 0, CensorSettings.SumCensorCount + CensorSettings.SumFailedCount + CensorSettings.SumIntCensorCount + CensorSettings.SumLeftCensorCount, ColumnWidth, ValueFormatter.FormatValue(CensorSettings.TMin, DataName), ColumnWidth, ValueFormatter.FormatValue(CensorSettings.TMax, DataName), ColumnWidth, _reportTable)
+            ReportPrinter.WriteRow(Labels2(11), 0, CensorSettings.NumRowsCensor + CensorSettings.NumRowsFail + CensorSettings.NumIntCensorRows + CensorSettings.NumLeftCensorRows, 0, CensorSettings.SumCensorCount + CensorSettings.SumFailedCount + CensorSettings.SumIntCensorCount + CensorSettings.SumLeftCensorCount, ColumnWidth, ValueFormatter.FormatValue(CensorSettings.TMin, DataName), ColumnWidth, ValueFormatter.FormatValue(CensorSettings.TMax, DataName), ColumnWidth, _reportTable)
             ReportPrinter.WriteBlankLine(_reportTable)
 
             ' This switches back to header formatting for the second section's title.

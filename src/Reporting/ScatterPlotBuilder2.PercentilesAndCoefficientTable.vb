@@ -22,8 +22,8 @@ Namespace Reporting
             ReportPrinter.WriteSectionTitle(Labels2(86), 0, _reportTable)
 
             ReportPrinter.ApplyTabStops(Rulers(9), _reportTable)
-            ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(844446), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _reportTable)
-            ReportPrinter.Invoke(StringTable.GetString(553675), 0, _variableNames(2), 0, StringTable.GetString(147311), 0, _variableNames(1), 0, NoteText & StringTable.GetString(912713), 0, NoteText & StringTable.GetString(912713), 0, _reportTable)
+            ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(844446), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _reportTable)
+            ReportPrinter.WriteRow(StringTable.GetString(553675), 0, _variableNames(2), 0, StringTable.GetString(147311), 0, _variableNames(1), 0, NoteText & StringTable.GetString(912713), 0, NoteText & StringTable.GetString(912713), 0, _reportTable)
 
             ReportPrinter.ApplyFormatting(_reportTable, 0, 0)
 
@@ -137,7 +137,7 @@ Namespace Reporting
                         _rowValues(4) = ValueFormatter.FormatValue(Offset, DataName)
                         _rowValues(5) = ValueFormatter.FormatValue(FontSize, DataName)
                         _rowValues(6) = ValueFormatter.FormatValue(MarkerSize, DataName)
-                        ReportPrinter.Invoke(_rowValues(1), ColumnWidth, _rowValues(2), ColumnWidth, _rowValues(3), ColumnWidth, _rowValues(4), ColumnWidth, _rowValues(5), ColumnWidth, _rowValues(6), ColumnWidth, _reportTable)
+                        ReportPrinter.WriteRow(_rowValues(1), ColumnWidth, _rowValues(2), ColumnWidth, _rowValues(3), ColumnWidth, _rowValues(4), ColumnWidth, _rowValues(5), ColumnWidth, _rowValues(6), ColumnWidth, _reportTable)
                     Next LastIndex
                 End If
 

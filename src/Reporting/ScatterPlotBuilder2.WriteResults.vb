@@ -20,9 +20,9 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
 
         '--Output comparisons
         ReportPrinter.ApplyTabStops(Rulers(9), _reportTable)
-        ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(804509), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _reportTable)
+        ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(804509), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _reportTable)
 
-        ReportPrinter.Invoke(StringTable.GetString(553675), 0, _variableNames(2), 0, _variableNames(1), 0, StringTable.GetString(1019260), 0, NoteText & StringTable.GetString(912713), 0, NoteText & StringTable.GetString(912713), 0, _reportTable)
+        ReportPrinter.WriteRow(StringTable.GetString(553675), 0, _variableNames(2), 0, _variableNames(1), 0, StringTable.GetString(1019260), 0, NoteText & StringTable.GetString(912713), 0, NoteText & StringTable.GetString(912713), 0, _reportTable)
 
         ReportPrinter.ApplyFormatting(_reportTable, 0, 0)
 
@@ -163,7 +163,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
                                 _rowValues(6) = ValueFormatter.FormatValue(MarginBottom / (MarginBottom + FailureProbability * Math.Exp(-ErrorTerm)) * 100, PercentFormat)
                             End If
                         End If
-                        ReportPrinter.Invoke(_rowValues(1), ColumnWidth, _rowValues(2), ColumnWidth, _rowValues(3), ColumnWidth, _rowValues(4), ColumnWidth, _rowValues(5), ColumnWidth, _rowValues(6), ColumnWidth, _reportTable)
+                        ReportPrinter.WriteRow(_rowValues(1), ColumnWidth, _rowValues(2), ColumnWidth, _rowValues(3), ColumnWidth, _rowValues(4), ColumnWidth, _rowValues(5), ColumnWidth, _rowValues(6), ColumnWidth, _reportTable)
                     End If
                 Next
             End If

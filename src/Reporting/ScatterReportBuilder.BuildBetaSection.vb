@@ -23,8 +23,8 @@ Partial Friend NotInheritable Class ScatterReportBuilder
             ReportPrinter.AddSectionEntry(1, 1, RulerMarks, Sections)
             ReportPrinter.ApplyTabStops(Rulers(7), HeadingSection)
             ReportPrinter.ApplyFormatting(HeadingSection, 1, 1)
-            ReportPrinter.Invoke(StringTable.GetString(1079327), 0, StringTable.GetString(340341), 0, StringTable.GetString(340341), 0, StringTable.GetString(796405), 0, StringTable.GetString(1079336), 0, StringTable.GetString(796405), 0, HeadingSection)
-            ReportPrinter.Invoke(StringTable.GetString(437238), 0, StringTable.GetString(487539), 0, StringTable.GetString(437238), 0, StringTable.GetString(811864), 0, StringTable.GetString(340963), 0, StringTable.GetString(1079353), 0, HeadingSection)
+            ReportPrinter.WriteRow(StringTable.GetString(1079327), 0, StringTable.GetString(340341), 0, StringTable.GetString(340341), 0, StringTable.GetString(796405), 0, StringTable.GetString(1079336), 0, StringTable.GetString(796405), 0, HeadingSection)
+            ReportPrinter.WriteRow(StringTable.GetString(437238), 0, StringTable.GetString(487539), 0, StringTable.GetString(437238), 0, StringTable.GetString(811864), 0, StringTable.GetString(340963), 0, StringTable.GetString(1079353), 0, HeadingSection)
             ReportPrinter.ApplyFormatting(HeadingSection, 0, 0)
             RulerPending = 1
          End If
@@ -44,7 +44,7 @@ Partial Friend NotInheritable Class ScatterReportBuilder
             ' UpperBoundText is reused to hold the whole range, lower bound, separator, then upper
             ' bound.
             UpperBoundText = LowerBoundText & StringTable.GetString(920361) & UpperBoundText
-            ReportPrinter.Invoke(.BetaName, 0, .Name, 0, .XVar.VarName, 0, .Beta, PaddingWidth, .StartValue, PaddingWidth, UpperBoundText, PaddingWidth, HeadingSection)
+            ReportPrinter.WriteRow(.BetaName, 0, .Name, 0, .XVar.VarName, 0, .Beta, PaddingWidth, .StartValue, PaddingWidth, UpperBoundText, PaddingWidth, HeadingSection)
          End With
          ' When the page counter reaches PageLimit it restarts at 1. Clearing RulerPending makes
          ' the next row write a fresh header before it.

@@ -77,14 +77,14 @@ Partial Friend NotInheritable Class ScatterReportBuilder
                                                   ReportSettings.Columns(CurrentSectionIndex), 0, HeadingSection)
                 Else
 
-                    Call ReportPrinter.Invoke(StringTable.GetString(553675), 0,
+                    Call ReportPrinter.WriteRow(StringTable.GetString(553675), 0,
                                               StringTable.GetString(804620), 0,
                                               StringTable.GetString(568862), 0,
                                               StringTable.GetString(1078352), 0,
                                               StringTable.GetString(1078385), 0,
                                               StringTable.GetString(804509), 0, HeadingSection)
 
-                    Call ReportPrinter.Invoke(StringTable.GetString(808514), 0,
+                    Call ReportPrinter.WriteRow(StringTable.GetString(808514), 0,
                                               ReportSettings.Columns(CurrentSectionIndex), 0,
                                               ReportSettings.Columns(CurrentSectionIndex), 0,
                                               StringTable.GetString(1078418), 0,
@@ -150,7 +150,7 @@ Partial Friend NotInheritable Class ScatterReportBuilder
 
                 If PointVisible = 1 Then
 
-                    Call ReportPrinter.Invoke(RowBuffer(1), 0, RowBuffer(2), PaddingWidth, RowBuffer(3), PaddingWidth, RowBuffer(4), PaddingWidth, RowBuffer(5), PaddingWidth, RowBuffer(6), PaddingWidth, HeadingSection)
+                    Call ReportPrinter.WriteRow(RowBuffer(1), 0, RowBuffer(2), PaddingWidth, RowBuffer(3), PaddingWidth, RowBuffer(4), PaddingWidth, RowBuffer(5), PaddingWidth, RowBuffer(6), PaddingWidth, HeadingSection)
                     If ReportSettings.PageLayout.CurrentPage = ReportSettings.PageLayout.PageLimit Then
                         ReportSettings.PageLayout.CurrentPage = 1
                         RulerPending = 0

@@ -1074,10 +1074,10 @@ Module SectionReports
                ReportPrinter.WriteSection(labels(115), labels(115), 0, header)
                ReportPrinter.AddSectionEntry(115, 115, options.SectionIndex, sections)
                ReportPrinter.ApplyFormatting(header, 1, 0)
-               ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, "", 0, "", 0, "", 0, "", 0, StringTable.GetString(818405), 0, header)
-               ReportPrinter.Invoke(labels(20), 0, "", 0, "", 0, "", 0, StringTable.GetString(352827), 0, StringTable.GetString(799954), 0, StringTable.GetString(832882), 0, StringTable.GetString(799954), 0, StringTable.GetString(907471), 0, header)
+               ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, "", 0, "", 0, "", 0, "", 0, StringTable.GetString(818405), 0, header)
+               ReportPrinter.WriteRow(labels(20), 0, "", 0, "", 0, "", 0, StringTable.GetString(352827), 0, StringTable.GetString(799954), 0, StringTable.GetString(832882), 0, StringTable.GetString(799954), 0, StringTable.GetString(907471), 0, header)
                ReportPrinter.ApplyFormatting(header, 1, 1)
-               ReportPrinter.Invoke(labels(30), 0, StringTable.GetString(833002), 0, StringTable.GetString(804833), 0, StringTable.GetString(804840), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(907488), 0, header)
+               ReportPrinter.WriteRow(labels(30), 0, StringTable.GetString(833002), 0, StringTable.GetString(804833), 0, StringTable.GetString(804840), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(907488), 0, header)
                ReportPrinter.ApplyTabStops(rulers(12), header)
                ReportPrinter.ApplyFormatting(header, 0, 0)
             End If
@@ -1108,7 +1108,7 @@ Module SectionReports
             Else
                cells(9) = StringTable.GetString(907556)
             End If
-            ReportPrinter.Invoke(cells(1), 0, cells(2), options.Decimals, cells(3), options.Decimals, cells(4), options.Decimals, cells(5), options.Decimals, cells(6), options.Decimals, cells(7), options.Decimals, cells(8), options.Decimals, cells(9), options.Decimals, header)
+            ReportPrinter.WriteRow(cells(1), 0, cells(2), options.Decimals, cells(3), options.Decimals, cells(4), options.Decimals, cells(5), options.Decimals, cells(6), options.Decimals, cells(7), options.Decimals, cells(8), options.Decimals, cells(9), options.Decimals, header)
          End If
       Next term
 
@@ -1149,9 +1149,9 @@ Module SectionReports
                ReportPrinter.ApplyFormatting(header, 1, 1)
                ReportPrinter.WriteSection(labels(116), labels(116), 0, header)
                ReportPrinter.AddSectionEntry(116, 116, options.SectionIndex, sections)
-               ReportPrinter.Invoke("", 0, StringTable.GetString(84070), 0, StringTable.GetString(907387), 0, StringTable.GetString(907402), 0, StringTable.GetString(907571), 0, "", 0, "", 0, "", 0, StringTable.GetString(818405), 0, header)
-               ReportPrinter.Invoke(labels(20), 0, StringTable.GetString(907413), 0, StringTable.GetString(907424), 0, StringTable.GetString(907445), 0, StringTable.GetString(348075), 0, StringTable.GetString(832882), 0, "", 0, StringTable.GetString(799954), 0, StringTable.GetString(818426), 0, header)
-               ReportPrinter.Invoke(labels(30), 0, StringTable.GetString(907456), 0, StringTable.GetString(907456), 0, StringTable.GetString(907456), 0, StringTable.GetString(340278), 0, StringTable.GetString(340963), 0, StringTable.GetString(797856), 0, StringTable.GetString(799963), 0, StringTable.GetString(907586), 0, header)
+               ReportPrinter.WriteRow("", 0, StringTable.GetString(84070), 0, StringTable.GetString(907387), 0, StringTable.GetString(907402), 0, StringTable.GetString(907571), 0, "", 0, "", 0, "", 0, StringTable.GetString(818405), 0, header)
+               ReportPrinter.WriteRow(labels(20), 0, StringTable.GetString(907413), 0, StringTable.GetString(907424), 0, StringTable.GetString(907445), 0, StringTable.GetString(348075), 0, StringTable.GetString(832882), 0, "", 0, StringTable.GetString(799954), 0, StringTable.GetString(818426), 0, header)
+               ReportPrinter.WriteRow(labels(30), 0, StringTable.GetString(907456), 0, StringTable.GetString(907456), 0, StringTable.GetString(907456), 0, StringTable.GetString(340278), 0, StringTable.GetString(340963), 0, StringTable.GetString(797856), 0, StringTable.GetString(799963), 0, StringTable.GetString(907586), 0, header)
                ReportPrinter.ApplyTabStops(rulers(13), header)
                ReportPrinter.ApplyFormatting(header, 0, 0)
             End If
@@ -1176,7 +1176,7 @@ Module SectionReports
             Else
                cells(9) = StringTable.GetString(907556)
             End If
-            ReportPrinter.Invoke(cells(1), 0, cells(2), options.Decimals, cells(3), options.Decimals, cells(4), options.Decimals, cells(5), options.Decimals, cells(6), options.Decimals, cells(7), options.Decimals, cells(8), options.Decimals, cells(9), 0, header)
+            ReportPrinter.WriteRow(cells(1), 0, cells(2), options.Decimals, cells(3), options.Decimals, cells(4), options.Decimals, cells(5), options.Decimals, cells(6), options.Decimals, cells(7), options.Decimals, cells(8), options.Decimals, cells(9), 0, header)
          End If
       Next term
 

@@ -114,13 +114,13 @@ Partial Friend NotInheritable Class SpectrumReport
 
 
                 ReportPrinter.ApplyFormatting(_document, 1, 1)
-                ReportPrinter.Invoke(
+                ReportPrinter.WriteRow(
                                         "", 0,
                                         "", 0,
                                         StringTable.GetString(823273), 0,
                                         StringTable.GetString(799954), 0,
                                         "", 0, _document)
-                ReportPrinter.Invoke(StringTable.GetString(823072), 0,
+                ReportPrinter.WriteRow(StringTable.GetString(823072), 0,
                                                 StringTable.GetString(797856), 0,
                                                 StringTable.GetString(823252), 0,
                                                 StringTable.GetString(799963), 0,
@@ -151,7 +151,7 @@ Partial Friend NotInheritable Class SpectrumReport
                     _extraObjects(5) = _labels(65)
                 End If
 
-                ReportPrinter.Invoke(_extraObjects(1), 0, _extraObjects(2), CellSeparator, _extraObjects(3), CellSeparator, _extraObjects(4), CellSeparator, _extraObjects(5), 0, _document)
+                ReportPrinter.WriteRow(_extraObjects(1), 0, _extraObjects(2), CellSeparator, _extraObjects(3), CellSeparator, _extraObjects(4), CellSeparator, _extraObjects(5), 0, _document)
 
                 ' A break only comes when more rows remain, so the last row never starts an empty
                 ' page. Clearing TitleWritten reprints the title and column headers on the new

@@ -134,8 +134,8 @@ Private Sub BuildSummaryReport()
     ReportPrinter.ApplyFormatting(_document, 0, 0)
     ReportPrinter.ApplyTabStops(_rulers(8), _document)
     ReportPrinter.ApplyFormatting(_document, 1, 1)
-    ReportPrinter.Invoke(StringTable.GetString(796405), 0, StringTable.GetString(796405), 0, StringTable.GetString(128886), 0, "", 0, StringTable.GetString(799954), 0, _document)
-    ReportPrinter.Invoke(StringTable.GetString(437238), 0, StringTable.GetString(811864), 0, StringTable.GetString(340974), 0, StringTable.GetString(800643), 0, StringTable.GetString(799963), 0, _document)
+    ReportPrinter.WriteRow(StringTable.GetString(796405), 0, StringTable.GetString(796405), 0, StringTable.GetString(128886), 0, "", 0, StringTable.GetString(799954), 0, _document)
+    ReportPrinter.WriteRow(StringTable.GetString(437238), 0, StringTable.GetString(811864), 0, StringTable.GetString(340974), 0, StringTable.GetString(800643), 0, StringTable.GetString(799963), 0, _document)
 
     ReportPrinter.ApplyFormatting(_document, 0, 0)
 

@@ -1161,15 +1161,15 @@ Module StemLeafPlot
 			Case 4
 				ReportPrinter.WriteCells(args(1), 0, args(2), 0, args(3), 0, args(4), 0, header)
 			Case 5
-				ReportPrinter.Invoke(args(1), 0, args(2), 0, args(3), 0, args(4), 0, args(5), 0, header)
+				ReportPrinter.WriteRow(args(1), 0, args(2), 0, args(3), 0, args(4), 0, args(5), 0, header)
 			Case 6
-				ReportPrinter.Invoke(args(1), 0, args(2), 0, args(3), 0, args(4), 0, args(5), 0, args(6), 0, header)
+				ReportPrinter.WriteRow(args(1), 0, args(2), 0, args(3), 0, args(4), 0, args(5), 0, args(6), 0, header)
 			Case 7
 				ReportPrinter.WriteRow(args(1), 0, args(2), 0, args(3), 0, args(4), 0, args(5), 0, args(6), 0, args(7), 0, header)
 			Case 8
 				ReportPrinter.WriteRow(args(1), 0, args(2), 0, args(3), 0, args(4), 0, args(5), 0, args(6), 0, args(7), 0, args(8), 0, header)
 			Case 9
-				ReportPrinter.Invoke(args(1), 0, args(2), 0, args(3), 0, args(4), 0, args(5), 0, args(6), 0, args(7), 0, args(8), 0, args(9), 0, header)
+				ReportPrinter.WriteRow(args(1), 0, args(2), 0, args(3), 0, args(4), 0, args(5), 0, args(6), 0, args(7), 0, args(8), 0, args(9), 0, header)
 		End Select
 	End Sub
 End Module

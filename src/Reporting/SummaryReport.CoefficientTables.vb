@@ -27,11 +27,11 @@ Partial Friend NotInheritable Class SummaryReport
 
 		'First paragraph
 		Call ReportPrinter.ApplyFormatting(_tableFormat, 1, 0)
-		Call ReportPrinter.Invoke("", 0, "", 0, _messageTexts(163), 0, _messageTexts(18), 0, "", 0, _messageTexts(161), 0, _tableFormat)
+		Call ReportPrinter.WriteRow("", 0, "", 0, _messageTexts(163), 0, _messageTexts(18), 0, "", 0, _messageTexts(161), 0, _tableFormat)
 
 		'Second paragraph
 		Call ReportPrinter.ApplyFormatting(_tableFormat, 1, 1)
-		Call ReportPrinter.Invoke(_messageTexts(10), 0, _messageTexts(17), 0, _messageTexts(164), 0, _messageTexts(165), 0, _messageTexts(33), 0, _messageTexts(28), 0, _tableFormat)
+		Call ReportPrinter.WriteRow(_messageTexts(10), 0, _messageTexts(17), 0, _messageTexts(164), 0, _messageTexts(165), 0, _messageTexts(33), 0, _messageTexts(28), 0, _tableFormat)
 
 		'Third Paragraph
 		Call ReportPrinter.ApplyFormatting(_tableFormat, 0, 0)
@@ -77,7 +77,7 @@ Partial Friend NotInheritable Class SummaryReport
 			End If
 		End If
 
-		Call ReportPrinter.Invoke(_messageTexts(19), 0, LastRow, Capacity, [Step], Capacity, Margin, Capacity, ValueFormatter.FormatValue(Tolerance, StringTable.GetString(894553)), Capacity, ValueFormatter.FormatValue(Thickness, StringTable.GetString(892355)), Capacity, _tableFormat)
+		Call ReportPrinter.WriteRow(_messageTexts(19), 0, LastRow, Capacity, [Step], Capacity, Margin, Capacity, ValueFormatter.FormatValue(Tolerance, StringTable.GetString(894553)), Capacity, ValueFormatter.FormatValue(Thickness, StringTable.GetString(892355)), Capacity, _tableFormat)
 
 		Call ReportPrinter.WriteCells(_messageTexts(24), 0, Bias, Capacity, Limit, Capacity, Gain, Capacity, _tableFormat)
 		' A SampleSize of 1 makes this divisor zero.
@@ -129,7 +129,7 @@ Partial Friend NotInheritable Class SummaryReport
 
 		'Second paragraph
 		Call ReportPrinter.ApplyFormatting(_tableFormat, 1, 1)
-		Call ReportPrinter.Invoke(_messageTexts(7), 0, _messageTexts(9), 0, _messageTexts(18), 0, _messageTexts(20), 0, _messageTexts(168), 0, _messageTexts(169), 0, _tableFormat)
+		Call ReportPrinter.WriteRow(_messageTexts(7), 0, _messageTexts(9), 0, _messageTexts(18), 0, _messageTexts(20), 0, _messageTexts(168), 0, _messageTexts(169), 0, _tableFormat)
 
 		'One row per variable
 		Call ReportPrinter.ApplyFormatting(_tableFormat, 0, 0)
@@ -145,7 +145,7 @@ Partial Friend NotInheritable Class SummaryReport
 			If _designMatrix(Anchor, [End]) > 0 And SampleSize > 1 Then
 				Weight = Math.Sqrt(_designMatrix(Anchor, [End]) / (SampleSize - 1))
 			End If
-			Call ReportPrinter.Invoke(_rowLabels(Delay), 0, SampleSize, Capacity, _meanValues(Delay), Capacity, Weight, Capacity, Maxima(Delay), Capacity, Sums(Delay), Capacity, _tableFormat)
+			Call ReportPrinter.WriteRow(_rowLabels(Delay), 0, SampleSize, Capacity, _meanValues(Delay), Capacity, Weight, Capacity, Maxima(Delay), Capacity, Sums(Delay), Capacity, _tableFormat)
 		Next Delay
 
 		Call ReportPrinter.WriteBlankLine(_tableFormat)

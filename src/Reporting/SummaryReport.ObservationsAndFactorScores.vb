@@ -100,7 +100,7 @@ Namespace Reporting
                     Call ReportPrinter.WriteCells(_messageTexts(11), 0, _messageTexts(42), 0, _messageTexts(45), 0, _messageTexts(42), 0, _
                         _tableFormat)
                     Call ReportPrinter.ApplyFormatting(_tableFormat, 1, 1)
-                    Call ReportPrinter.Invoke(_messageTexts(7), 0, _messageTexts(43), 0, _messageTexts(46), 0, _messageTexts(43), 0, _
+                    Call ReportPrinter.WriteRow(_messageTexts(7), 0, _messageTexts(43), 0, _messageTexts(46), 0, _messageTexts(43), 0, _
                         StringTable.GetString(1182245), 0, _tableFormat)
                     Call ReportPrinter.ApplyFormatting(_tableFormat, 0, 0)
                 End If
@@ -146,7 +146,7 @@ Namespace Reporting
                     End If
                 End If
 
-                Call ReportPrinter.Invoke(_rowLabels(Delay), 0, _rowValues(1), Capacity, _rowValues(2), Capacity, _
+                Call ReportPrinter.WriteRow(_rowLabels(Delay), 0, _rowValues(1), Capacity, _rowValues(2), Capacity, _
                     _rowValues(3), Capacity, _rowValues(4), Capacity, _tableFormat)
 
                 ' Rank is reset before the blank line and notes. The other table resets it after

@@ -232,7 +232,7 @@ PastLoop1:
                         ' With one group K1 is 0, so the label lands in D(0), which is never
                         ' printed.
                         K1 = 1
-                        ReportPrinter.Invoke(StringTable.GetString(111410), 0, StringTable.GetString(487539), 0, _
+                        ReportPrinter.WriteRow(StringTable.GetString(111410), 0, StringTable.GetString(487539), 0, _
                                              StringTable.GetString(143770), 0, StringTable.GetString(623777), 0, _
                                              StringTable.GetString(81888), 0, StringTable.GetString(81903), 0, Heading)
                     Else
@@ -240,7 +240,7 @@ PastLoop1:
                                 0, 1, 1, 1, 1, 1, 1)
                         ReportPrinter.ApplyTabStops(Q(8), Heading)
                         K1 = 0
-                        ReportPrinter.Invoke(StringTable.GetString(487539), 0, StringTable.GetString(143770), 0, _
+                        ReportPrinter.WriteRow(StringTable.GetString(487539), 0, StringTable.GetString(143770), 0, _
                                              StringTable.GetString(623777), 0, StringTable.GetString(81888), 0, _
                                              StringTable.GetString(81903), 0, Heading)
                     End If
@@ -281,7 +281,7 @@ PastLoop1:
                                 End Select
 
                             End With
-                            ReportPrinter.Invoke(D(1), 0, D(2), 0, D(3), Pw.Dbl, D(4), Pw.Dbl, D(5), _
+                            ReportPrinter.WriteRow(D(1), 0, D(2), 0, D(3), Pw.Dbl, D(4), Pw.Dbl, D(5), _
                                               Pw.Dbl, D(6), Pw.Dbl, Heading)
 
                         Next L
@@ -328,8 +328,8 @@ PastLoop1:
                                                   Pw.CLAlphaStr & StringTable.GetString(912713), 0, Heading)
                                 Else
                                     ReportPrinter.ApplyTabStops(Q(2), Heading)
-                                    ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, Heading)
-                                    ReportPrinter.Invoke("", 0, StringTable.GetString(1172886), 0, StringTable.GetString(811864), 0, _
+                                    ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, Heading)
+                                    ReportPrinter.WriteRow("", 0, StringTable.GetString(1172886), 0, StringTable.GetString(811864), 0, _
                                                   Pw.CLAlphaStr & StringTable.GetString(912713), 0, _
                                                   Pw.CLAlphaStr & StringTable.GetString(912713), 0, Heading)
                                 End If
@@ -436,9 +436,9 @@ PastLoop1:
                             ' print as lower 25 (from D(5)) and upper 40 (from D(4)). In the
                             ' multi-group layout the same swap shows as D(6) printed before D(5).
                             If Pw.NumGroups = 1 Then
-                                ReportPrinter.Invoke(D(1), 0, D(3), Pw.Dbl, D(5), Pw.Dbl, D(4), Pw.Dbl, D(6), Pw.Dbl, Heading)
+                                ReportPrinter.WriteRow(D(1), 0, D(3), Pw.Dbl, D(5), Pw.Dbl, D(4), Pw.Dbl, D(6), Pw.Dbl, Heading)
                             Else
-                                ReportPrinter.Invoke(D(1), 0, D(2), Pw.Dbl, D(4), Pw.Dbl, D(6), Pw.Dbl, D(5), Pw.Dbl, Heading)
+                                ReportPrinter.WriteRow(D(1), 0, D(2), Pw.Dbl, D(4), Pw.Dbl, D(6), Pw.Dbl, D(5), Pw.Dbl, Heading)
                             End If
                             Row = Row + 1
                         Next P
@@ -558,8 +558,8 @@ PastLoop1:
                     ReportPrinter.WriteBlankLine(Heading)
                     ReportPrinter.ApplyFormatting(Heading, 1, 1)
                     ReportPrinter.ApplyTabStops(Q(13), Heading)
-                    ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(799954), 0, StringTable.GetString(796544), 0, Heading)
-                    ReportPrinter.Invoke(StringTable.GetString(892919), 0, StringTable.GetString(362985), 0, _
+                    ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(799954), 0, StringTable.GetString(796544), 0, Heading)
+                    ReportPrinter.WriteRow(StringTable.GetString(892919), 0, StringTable.GetString(362985), 0, _
                                   StringTable.GetString(797856), 0, StringTable.GetString(799963), 0, _
                                   StringTable.GetString(1173367) & Pw.CLAlpha & StringTable.GetString(36888), 0, Heading)
                     ReportPrinter.ApplyFormatting(Heading, 0, 0)
@@ -580,7 +580,7 @@ PastLoop1:
                         Else
                             D(5) = StringTable.GetString(199621)
                         End If
-                        ReportPrinter.Invoke(D(1), 0, D(2), Pw.Dbl, D(3), Pw.Dbl, D(4), Pw.Dbl, D(5), Pw.Dbl, Heading)
+                        ReportPrinter.WriteRow(D(1), 0, D(2), Pw.Dbl, D(3), Pw.Dbl, D(4), Pw.Dbl, D(5), Pw.Dbl, Heading)
                     Next TestNum
                     ReportPrinter.WriteBlankLine(Heading)
 
@@ -768,12 +768,12 @@ PastLoop1:
 
                             If Pw.NumGroups = 1 Then
                                 ReportPrinter.ApplyTabStops(Q(4), Heading)
-                                ReportPrinter.Invoke("", 0, StringTable.GetString(802546), 0, StringTable.GetString(128886), 0, _
+                                ReportPrinter.WriteRow("", 0, StringTable.GetString(802546), 0, StringTable.GetString(128886), 0, _
                                               StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, "", 0, Heading)
-                                ReportPrinter.Invoke(StringTable.GetString(799398), 0, StringTable.GetString(220365), 0, _
+                                ReportPrinter.WriteRow(StringTable.GetString(799398), 0, StringTable.GetString(220365), 0, _
                                               StringTable.GetString(340974), 0, Pw.CLAlphaStr & StringTable.GetString(912713), 0, _
                                               Pw.CLAlphaStr & StringTable.GetString(912713), 0, StringTable.GetString(1173104), 0, Heading)
-                                ReportPrinter.Invoke(StringTable.GetString(1173113), 0, StringTable.GetString(1173120), 0, _
+                                ReportPrinter.WriteRow(StringTable.GetString(1173113), 0, StringTable.GetString(1173120), 0, _
                                               StringTable.GetString(1173129), 0, StringTable.GetString(1173144), 0, _
                                               StringTable.GetString(1173144), 0, StringTable.GetString(623777), 0, Heading)
                                 ReportPrinter.ApplyFormatting(Heading, 0, 0)
@@ -947,11 +947,11 @@ PastLoop1:
                                               StringTable.GetString(816869), 0, StringTable.GetString(816869), 0, Heading)
                             Else
                                 ReportPrinter.ApplyTabStops(Q(2), Heading)
-                                ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, Heading)
-                                ReportPrinter.Invoke("", 0, StringTable.GetString(220365), 0, StringTable.GetString(844446), 0, _
+                                ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, Heading)
+                                ReportPrinter.WriteRow("", 0, StringTable.GetString(220365), 0, StringTable.GetString(844446), 0, _
                                               Pw.CLAlphaStr & StringTable.GetString(912713), 0, _
                                               Pw.CLAlphaStr & StringTable.GetString(912713), 0, Heading)
-                                ReportPrinter.Invoke(Pw.GroupName, 0, StringTable.GetString(1173857), 0, StringTable.GetString(816869), 0, _
+                                ReportPrinter.WriteRow(Pw.GroupName, 0, StringTable.GetString(1173857), 0, StringTable.GetString(816869), 0, _
                                               StringTable.GetString(816869), 0, StringTable.GetString(816869), 0, Heading)
                             End If
                             ReportPrinter.ApplyFormatting(Heading, 0, 0)
@@ -1027,9 +1027,9 @@ PastLoop1:
                             If ConTimeMin <> -1.7E+308 Then D(K2 + 4) = ValueFormatter.FormatValue(Pw.FlipCons - ConTimeMin, Pw.FmtTime)
                             If ConTimeMax <> -1.7E+308 Then D(K2 + 5) = ValueFormatter.FormatValue(Pw.FlipCons - ConTimeMax, Pw.FmtTime)
                             If Pw.NumGroups = 1 Then
-                                ReportPrinter.Invoke(D(1), 0, D(3), Pw.Dbl, D(5), Pw.Dbl, D(4), Pw.Dbl, D(6), Pw.Dbl, Heading)
+                                ReportPrinter.WriteRow(D(1), 0, D(3), Pw.Dbl, D(5), Pw.Dbl, D(4), Pw.Dbl, D(6), Pw.Dbl, Heading)
                             Else
-                                ReportPrinter.Invoke(D(1), 0, D(2), Pw.Dbl, D(4), Pw.Dbl, D(6), Pw.Dbl, D(5), Pw.Dbl, Heading)
+                                ReportPrinter.WriteRow(D(1), 0, D(2), Pw.Dbl, D(4), Pw.Dbl, D(6), Pw.Dbl, D(5), Pw.Dbl, Heading)
                             End If
                             Row = Row + 1
                         Next J

@@ -193,7 +193,7 @@ Partial Friend NotInheritable Class TwoStageRegression
 
         ReportPrinter.WriteCells(StringTable.GetString(893770), 0, StringTable.GetString(119935), 0, StringTable.GetString(894883), 0, StringTable.GetString(894898), 0, _report)
 
-        ReportPrinter.Invoke(StringTable.GetString(799489), 0, StringTable.GetString(797856), 0, StringTable.GetString(799939), 0, StringTable.GetString(800021), 0, StringTable.GetString(799438), 0, StringTable.GetString(817308), 0, _report)
+        ReportPrinter.WriteRow(StringTable.GetString(799489), 0, StringTable.GetString(797856), 0, StringTable.GetString(799939), 0, StringTable.GetString(800021), 0, StringTable.GetString(799438), 0, StringTable.GetString(817308), 0, _report)
 
 		ReportPrinter.ApplyFormatting(_report, 0, 0)
 
@@ -230,7 +230,7 @@ Partial Friend NotInheritable Class TwoStageRegression
              End If
          End If
 
-         ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, _report)
+         ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, _report)
 
 		ReDim _rowValues(7)
 		_rowValues(1) = StringTable.GetString(340974)

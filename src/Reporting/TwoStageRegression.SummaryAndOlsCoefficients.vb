@@ -119,7 +119,7 @@ Namespace Reporting
             , StringTable.GetString(128886), 0 _
             , _report)
 
-            Call ReportPrinter.Invoke(StringTable.GetString(340341), 0 _
+            Call ReportPrinter.WriteRow(StringTable.GetString(340341), 0 _
             , StringTable.GetString(623777), 0 _
             , StringTable.GetString(204463), 0 _
             , StringTable.GetString(811639), 0 _
@@ -149,7 +149,7 @@ Namespace Reporting
                 _rowValues(6) = ValueFormatter.FormatValue(_model.MaxHold(C), _formatStrings(9))
 
                 ' Every cell is given the same _printDecimals value.
-                Call ReportPrinter.Invoke(_rowValues(1), _printDecimals _
+                Call ReportPrinter.WriteRow(_rowValues(1), _printDecimals _
                 , _rowValues(2), _printDecimals _
                 , _rowValues(3), _printDecimals _
                 , _rowValues(4), _printDecimals _

@@ -37,9 +37,9 @@ Partial Friend NotInheritable Class TwoStageRegression
                     ReportPrinter.WriteBlankLine(_report)
                     ReportPrinter.ApplyTabStops(st, _report)
                     ReportPrinter.ApplyFormatting(_report, 1, 1)
-                    ReportPrinter.Invoke(StringTable.GetString(893770), 0, StringTable.GetString(913449), 0, StringTable.GetString(951361), 0, StringTable.GetString(128886), 0, StringTable.GetString(894855), 0, _report)
-                    ReportPrinter.Invoke(StringTable.GetString(893770), 0, StringTable.GetString(913449), 0, StringTable.GetString(821983), 0, StringTable.GetString(951429), 0, StringTable.GetString(955391), 0, StringTable.GetString(894855), 0, _report)
-                    ReportPrinter.Invoke(StringTable.GetString(487539), 0, StringTable.GetString(340341), 0, StringTable.GetString(1334885), 0, StringTable.GetString(1334910), 0, StringTable.GetString(1334925), 0, StringTable.GetString(1334940), 0, _report)
+                    ReportPrinter.WriteRow(StringTable.GetString(893770), 0, StringTable.GetString(913449), 0, StringTable.GetString(951361), 0, StringTable.GetString(128886), 0, StringTable.GetString(894855), 0, _report)
+                    ReportPrinter.WriteRow(StringTable.GetString(893770), 0, StringTable.GetString(913449), 0, StringTable.GetString(821983), 0, StringTable.GetString(951429), 0, StringTable.GetString(955391), 0, StringTable.GetString(894855), 0, _report)
+                    ReportPrinter.WriteRow(StringTable.GetString(487539), 0, StringTable.GetString(340341), 0, StringTable.GetString(1334885), 0, StringTable.GetString(1334910), 0, StringTable.GetString(1334925), 0, StringTable.GetString(1334940), 0, _report)
                     ReportPrinter.ApplyFormatting(_report, 0, 0)
                 End If
                 _linesOnPage = _linesOnPage + 1
@@ -68,7 +68,7 @@ Partial Friend NotInheritable Class TwoStageRegression
                     temp = 2 * (1 - NormalDistribution.TCdf(Math.Abs(temp1), _model.DFEstg1(jj)))
                     _rowValues(6) = ValueFormatter.FormatValue(temp, _formatStrings(6))
                 End If
-                ReportPrinter.Invoke(_rowValues(1), _printDecimals, _rowValues(2), _printDecimals, _rowValues(3), _printDecimals, _rowValues(4), _printDecimals, _rowValues(5), _printDecimals, _rowValues(6), _printDecimals, _report)
+                ReportPrinter.WriteRow(_rowValues(1), _printDecimals, _rowValues(2), _printDecimals, _rowValues(3), _printDecimals, _rowValues(4), _printDecimals, _rowValues(5), _printDecimals, _rowValues(6), _printDecimals, _report)
                 ' A page ends when it reaches PageLimit rows or after the last variable; resetting
                 ' the count makes the next row reprint the title and column headings.
                 If _linesOnPage = ReportSettings.PageLayout.PageLimit Or i = _model.Kex + _model.Kiv Then

@@ -122,7 +122,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                         ' Title lines whose five parts are all empty are not printed.
                         For _colorIndex = 1 To _lineCount
                             If Len(_groupTitles(_colorIndex) & _groupLabels2(_colorIndex) & _axisLabels(_colorIndex) & _footerTexts(_colorIndex) & _footnotes(_colorIndex)) > 0 Then
-                                ReportPrinter.Invoke(_groupTitles(_colorIndex), 0, _groupLabels2(_colorIndex), 0, _axisLabels(_colorIndex), 0, _footerTexts(_colorIndex), 0, _footnotes(_colorIndex), 0, _heSection)
+                                ReportPrinter.WriteRow(_groupTitles(_colorIndex), 0, _groupLabels2(_colorIndex), 0, _axisLabels(_colorIndex), 0, _footerTexts(_colorIndex), 0, _footnotes(_colorIndex), 0, _heSection)
                             End If
                         Next _colorIndex
                         ReportPrinter.ApplyFormatting(_heSection, 0, 0)
@@ -131,7 +131,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                         _pageCounter = ReportSettings.PageLayout.CurrentPage
                     End If
                     'Write results
-                    ReportPrinter.Invoke(_rowCells(1), _columnIndex2, _rowCells(2), _columnIndex2, _rowCells(3), _columnIndex2, _rowCells(4), _columnIndex2, _rowCells(5), _columnIndex2, _heSection)
+                    ReportPrinter.WriteRow(_rowCells(1), _columnIndex2, _rowCells(2), _columnIndex2, _rowCells(3), _columnIndex2, _rowCells(4), _columnIndex2, _rowCells(5), _columnIndex2, _heSection)
                     _pageCounter += 1
                     If _pageCounter >= ReportSettings.PageLayout.PageLimit Then _pageCounter = 0
                 End If

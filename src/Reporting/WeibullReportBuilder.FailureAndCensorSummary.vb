@@ -23,7 +23,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
             Call ReportPrinter.WriteSectionTitle(String.Concat(Segment), 0, _heSection)
         End If
         Call ReportPrinter.ApplyTabStops(_rulers(6), _heSection)
-        Call ReportPrinter.Invoke(StringTable.GetString(364478), 0, StringTable.GetString(843034), 0, StringTable.GetString(105128), 0, StringTable.GetString(20159), 0, StringTable.GetString(1019331), 0, _heSection)
+        Call ReportPrinter.WriteRow(StringTable.GetString(364478), 0, StringTable.GetString(843034), 0, StringTable.GetString(105128), 0, StringTable.GetString(20159), 0, StringTable.GetString(1019331), 0, _heSection)
         Call ReportPrinter.ApplyFormatting(_heSection, 0, 0)
         ReDim _gradientValues(_maxIndex)
         ' Both arrays are filled from index 1 up to _rowIndex2, so element 0 stays unused and the
@@ -60,7 +60,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                 ' Only the fifth column is formatted to _dataSet.ForDec; columns 2 to 4 go to the
                 ' printer as raw Double values.
                 _rowCells(5) = ValueFormatter.FormatValue(_censorValues(_dataSet.GroupIndex, _currentRow, 4), _dataSet.ForDec)
-                Call ReportPrinter.Invoke(_rowCells(1), 0, _rowCells(2), _columnIndex2, _rowCells(3), _columnIndex2, _rowCells(4), _columnIndex2, _rowCells(5), _columnIndex2, _heSection)
+                Call ReportPrinter.WriteRow(_rowCells(1), 0, _rowCells(2), _columnIndex2, _rowCells(3), _columnIndex2, _rowCells(4), _columnIndex2, _rowCells(5), _columnIndex2, _heSection)
             Next
         Else
             Call ReportPrinter.WriteCells(StringTable.GetString(1019350), 0, _heSection)
@@ -93,35 +93,35 @@ Partial Friend NotInheritable Class WeibullReportBuilder
         Call ReportPrinter.ApplyFormatting(_heSection, 1, 0)
         Call ReportPrinter.WriteCells(_labels(3), 0, _heSection)
         Call ReportPrinter.ApplyFormatting(_heSection, 1, 1)
-        Call ReportPrinter.Invoke(_labels(4), 0, StringTable.GetString(143770), 0, _labels(5), 0, _labels(6), 0, _labels(7), 0, _heSection)
+        Call ReportPrinter.WriteRow(_labels(4), 0, StringTable.GetString(143770), 0, _labels(5), 0, _labels(6), 0, _labels(7), 0, _heSection)
         Call ReportPrinter.ApplyFormatting(_heSection, 0, 0)
         Dim GT As PoissonModels.WeibullGroupType() = _dataSet.Group
         Dim j As Integer = _groupIndex
         ' The time range is printed only when the count is positive; otherwise the row shows just
         ' the row count and the summed count.
         If GT(j).SumFailCensorCount > 0 Then
-            Call ReportPrinter.Invoke(_labels(9), 0, GT(j).NumFailCensorRows, 0, GT(j).SumFailCensorCount, _columnIndex2, GT(j).TMinFCensor, _columnIndex2, GT(j).TMaxFCensor, _columnIndex2, _heSection)
+            Call ReportPrinter.WriteRow(_labels(9), 0, GT(j).NumFailCensorRows, 0, GT(j).SumFailCensorCount, _columnIndex2, GT(j).TMinFCensor, _columnIndex2, GT(j).TMaxFCensor, _columnIndex2, _heSection)
         Else
             Call ReportPrinter.WriteCells(_labels(9), 0, GT(j).NumFailCensorRows, 0, GT(j).SumFailCensorCount, _columnIndex2, _heSection)
         End If
         If GT(j).SumRightCensorCount > 0 Then
-            Call ReportPrinter.Invoke(_labels(17), 0, GT(j).NumRightCensorRows, _columnIndex2, GT(j).SumRightCensorCount, _columnIndex2, GT(j).TMinRCensor, _columnIndex2, GT(j).TMaxRCensor, _columnIndex2, _heSection)
+            Call ReportPrinter.WriteRow(_labels(17), 0, GT(j).NumRightCensorRows, _columnIndex2, GT(j).SumRightCensorCount, _columnIndex2, GT(j).TMinRCensor, _columnIndex2, GT(j).TMaxRCensor, _columnIndex2, _heSection)
         Else
             Call ReportPrinter.WriteCells(_labels(17), 0, GT(j).NumRightCensorRows, _columnIndex2, GT(j).SumRightCensorCount, _columnIndex2, _heSection)
         End If
         If GT(j).SumLeftCensorCount > 0 Then
-            Call ReportPrinter.Invoke(_labels(18), 0, GT(j).NumLeftCensorRows, _columnIndex2, GT(j).SumLeftCensorCount, _columnIndex2, GT(j).TMinLCensor, _columnIndex2, GT(j).TMaxLCensor, _columnIndex2, _heSection)
+            Call ReportPrinter.WriteRow(_labels(18), 0, GT(j).NumLeftCensorRows, _columnIndex2, GT(j).SumLeftCensorCount, _columnIndex2, GT(j).TMinLCensor, _columnIndex2, GT(j).TMaxLCensor, _columnIndex2, _heSection)
         Else
             Call ReportPrinter.WriteCells(_labels(18), 0, GT(j).NumLeftCensorRows, _columnIndex2, GT(j).SumLeftCensorCount, _columnIndex2, _heSection)
         End If
         If GT(j).SumIntCensorCount > 0 Then
-            Call ReportPrinter.Invoke(_labels(19), 0, GT(j).NumIntCensorRows, _columnIndex2, GT(j).SumIntCensorCount, _columnIndex2, GT(j).TMinICensor, _columnIndex2, GT(j).TMaxICensor, _columnIndex2, _heSection)
+            Call ReportPrinter.WriteRow(_labels(19), 0, GT(j).NumIntCensorRows, _columnIndex2, GT(j).SumIntCensorCount, _columnIndex2, GT(j).TMinICensor, _columnIndex2, GT(j).TMaxICensor, _columnIndex2, _heSection)
         Else
             Call ReportPrinter.WriteCells(_labels(19), 0, GT(j).NumIntCensorRows, _columnIndex2, GT(j).SumIntCensorCount, _columnIndex2, _heSection)
         End If
         ' The total line adds the row counts and summed counts of all four kinds, and takes its
         ' time range from the group's overall TMin and TMax.
-        Call ReportPrinter.Invoke(_labels(11), 0, GT(j).NumFailCensorRows + GT(j).NumRightCensorRows + GT(j).NumLeftCensorRows + GT(j).NumIntCensorRows, 0, GT(j).SumLeftCensorCount + GT(j).SumIntCensorCount + GT(j).SumRightCensorCount + GT(j).SumFailCensorCount, _columnIndex2, GT(j).TMin, _columnIndex2, GT(j).TMax, _columnIndex2, _heSection)
+        Call ReportPrinter.WriteRow(_labels(11), 0, GT(j).NumFailCensorRows + GT(j).NumRightCensorRows + GT(j).NumLeftCensorRows + GT(j).NumIntCensorRows, 0, GT(j).SumLeftCensorCount + GT(j).SumIntCensorCount + GT(j).SumRightCensorCount + GT(j).SumFailCensorCount, _columnIndex2, GT(j).TMin, _columnIndex2, GT(j).TMax, _columnIndex2, _heSection)
         Call ReportPrinter.WriteBlankLine(_heSection)
     End Sub
 End Class

@@ -97,7 +97,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                             For _colorIndex = 1 To _lineCount
                                 ' Skip a heading line when all five of its parts are empty, so no
                                 ' blank row is printed.
-                                If (Len(_groupTitles(_colorIndex) & _groupLabels2(_colorIndex) & _axisLabels(_colorIndex) & _footerTexts(_colorIndex) & _footnotes(_colorIndex)) > 0) Then ReportPrinter.Invoke(_groupTitles(_colorIndex), 0, _groupLabels2(_colorIndex), 0, _axisLabels(_colorIndex), 0, _footerTexts(_colorIndex), 0, _footnotes(_colorIndex), 0, _heSection)
+                                If (Len(_groupTitles(_colorIndex) & _groupLabels2(_colorIndex) & _axisLabels(_colorIndex) & _footerTexts(_colorIndex) & _footnotes(_colorIndex)) > 0) Then ReportPrinter.WriteRow(_groupTitles(_colorIndex), 0, _groupLabels2(_colorIndex), 0, _axisLabels(_colorIndex), 0, _footerTexts(_colorIndex), 0, _footnotes(_colorIndex), 0, _heSection)
                             Next _colorIndex
                             ReportPrinter.ApplyFormatting(_heSection, 0, 0)
 
@@ -105,7 +105,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                             ' not from zero.
                             _pageCounter = ReportSettings.PageLayout.CurrentPage
                         End If
-                        ReportPrinter.Invoke(_rowCells(1), _columnIndex2, _rowCells(2), _columnIndex2, _rowCells(3), _columnIndex2, _rowCells(4), _columnIndex2, _rowCells(5), _columnIndex2, _heSection)
+                        ReportPrinter.WriteRow(_rowCells(1), _columnIndex2, _rowCells(2), _columnIndex2, _rowCells(3), _columnIndex2, _rowCells(4), _columnIndex2, _rowCells(5), _columnIndex2, _heSection)
                         _pageCounter = _pageCounter + 1
                         ' Once the counter reaches PageLimit it drops back to 0, and the next
                         ' printed row repeats the title block.

@@ -122,7 +122,7 @@ Partial NotInheritable Class WeibullReportBuilder
 
 						For _colorIndex = 1 To _lineCount
 							' Title rows whose five parts are all empty are not printed.
-							If Len(_groupTitles(_colorIndex) & _groupLabels2(_colorIndex) & _axisLabels(_colorIndex) & _footerTexts(_colorIndex) & _footnotes(_colorIndex)) > 0 Then ReportPrinter.Invoke(_groupTitles(_colorIndex), 0, _groupLabels2(_colorIndex), 0, _axisLabels(_colorIndex), 0, _footerTexts(_colorIndex), 0, _footnotes(_colorIndex), 0, _heSection)
+							If Len(_groupTitles(_colorIndex) & _groupLabels2(_colorIndex) & _axisLabels(_colorIndex) & _footerTexts(_colorIndex) & _footnotes(_colorIndex)) > 0 Then ReportPrinter.WriteRow(_groupTitles(_colorIndex), 0, _groupLabels2(_colorIndex), 0, _axisLabels(_colorIndex), 0, _footerTexts(_colorIndex), 0, _footnotes(_colorIndex), 0, _heSection)
 						Next _colorIndex
 						ReportPrinter.ApplyFormatting(_heSection, 0, 0)
 						_pageCounter = ReportSettings.PageLayout.CurrentPage
@@ -135,7 +135,7 @@ Partial NotInheritable Class WeibullReportBuilder
 					_rowCells(3) = ValueFormatter.FormatValue(_survivalProbability, _dataSet.ValueFormat)
 					_rowCells(4) = ValueFormatter.FormatValue(_hazardRatio, _dataSet.ValueFormat)
 					_rowCells(5) = ValueFormatter.FormatValue(_upperCi, _dataSet.ValueFormat)
-					ReportPrinter.Invoke(_rowCells(1), _columnIndex2, _rowCells(2), _columnIndex2, _rowCells(3), _columnIndex2, _rowCells(4), _columnIndex2, _rowCells(5), _columnIndex2, _heSection)
+					ReportPrinter.WriteRow(_rowCells(1), _columnIndex2, _rowCells(2), _columnIndex2, _rowCells(3), _columnIndex2, _rowCells(4), _columnIndex2, _rowCells(5), _columnIndex2, _heSection)
 
 					_pageCounter = _pageCounter + 1
 					' Resetting to zero after PageLimit rows makes the headers repeat on the next

@@ -231,9 +231,9 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                     Next _columnIndex
 
 
-                    ReportPrinter.Invoke("", 0, "", 0, _summaryCells(1), 0, _summaryCells(2), 0, _summaryCells(3), 0, _summaryCells(4), 0, _heSection)
-                    ReportPrinter.Invoke(_bottomTitle.Word1, 0, StringTable.GetString(220365), 0, _headerTitle.Word1, 0, _headerTitle.Word1, 0, _headerTitle.Word1, 0, _headerTitle.Word1, 0, _heSection)
-                    ReportPrinter.Invoke(_bottomTitle.Word2, 0, StringTable.GetString(1019260), 0, _headerTitle.Word2, 0, _headerTitle.Word2, 0, _headerTitle.Word2, 0, _headerTitle.Word2, 0, _heSection)
+                    ReportPrinter.WriteRow("", 0, "", 0, _summaryCells(1), 0, _summaryCells(2), 0, _summaryCells(3), 0, _summaryCells(4), 0, _heSection)
+                    ReportPrinter.WriteRow(_bottomTitle.Word1, 0, StringTable.GetString(220365), 0, _headerTitle.Word1, 0, _headerTitle.Word1, 0, _headerTitle.Word1, 0, _headerTitle.Word1, 0, _heSection)
+                    ReportPrinter.WriteRow(_bottomTitle.Word2, 0, StringTable.GetString(1019260), 0, _headerTitle.Word2, 0, _headerTitle.Word2, 0, _headerTitle.Word2, 0, _headerTitle.Word2, 0, _heSection)
                     ReportPrinter.ApplyFormatting(_heSection, 0, 0)
 
                     ' The row counter restarts from the layout's current-page value after each
@@ -244,7 +244,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
 
                 _rowCells(1) = ValueFormatter.FormatValue(_dataSet.InputValues(_rowIndex2), _dataSet.NumberFormat)
                 _rowCells(2) = ValueFormatter.FormatValue(_alphaValue, _numberFormat)
-                ReportPrinter.Invoke(_rowCells(1), _columnIndex2, _rowCells(2), _columnIndex2, _rowCells(3), _columnIndex2, _rowCells(4), _columnIndex2, _rowCells(5), _columnIndex2, _rowCells(6), _columnIndex2, _heSection)
+                ReportPrinter.WriteRow(_rowCells(1), _columnIndex2, _rowCells(2), _columnIndex2, _rowCells(3), _columnIndex2, _rowCells(4), _columnIndex2, _rowCells(5), _columnIndex2, _rowCells(6), _columnIndex2, _heSection)
 
                 _pageCounter = _pageCounter + 1
                 ' When the counter reaches PageLimit it wraps to zero, which reprints the heading

@@ -34,16 +34,16 @@ Namespace Reporting
             ' and data rows share ruler 2.
             ReportPrinter.ApplyTabStops(_rulers(2), _heSection)
 
-            ReportPrinter.Invoke("", 0, _
+            ReportPrinter.WriteRow("", 0, _
                     StringTable.GetString(351974), 0, StringTable.GetString(81903), 0, StringTable.GetString(912545), 0, _
                         StringTable.GetString(912545), 0, StringTable.GetString(912545), 0, _heSection)
 
-            ReportPrinter.Invoke("", 0, _
+            ReportPrinter.WriteRow("", 0, _
                     StringTable.GetString(130226), 0, StringTable.GetString(843034), 0, StringTable.GetString(128886), 0, _
                         _titlePrefix & StringTable.GetString(912599), 0, _
                         _titlePrefix & StringTable.GetString(912614), 0, _heSection)
 
-            ReportPrinter.Invoke(StringTable.GetString(796405), 0, StringTable.GetString(811864), 0, StringTable.GetString(811864), 0, _
+            ReportPrinter.WriteRow(StringTable.GetString(796405), 0, StringTable.GetString(811864), 0, StringTable.GetString(811864), 0, _
             StringTable.GetString(340974), 0, StringTable.GetString(847078), 0, StringTable.GetString(847078), 0, _heSection)
 
 
@@ -66,9 +66,9 @@ Namespace Reporting
                 ' ParamLabelFlag only selects which label heads the row; the values are the same
                 ' either way.
                 If _dataSet.ParamLabelFlag >= 1 Then
-                    Call ReportPrinter.Invoke(StringTable.GetString(105128), 0, _rowCells(1), _columnIndex2, _rowCells(2), _columnIndex2, _rowCells(3), _columnIndex2, _rowCells(4), _columnIndex2, _rowCells(5), _columnIndex2, _heSection)
+                    Call ReportPrinter.WriteRow(StringTable.GetString(105128), 0, _rowCells(1), _columnIndex2, _rowCells(2), _columnIndex2, _rowCells(3), _columnIndex2, _rowCells(4), _columnIndex2, _rowCells(5), _columnIndex2, _heSection)
                 Else
-                    Call ReportPrinter.Invoke(StringTable.GetString(204463), 0, _rowCells(1), _columnIndex2, _rowCells(2), _columnIndex2, _rowCells(3), _columnIndex2, _rowCells(4), _columnIndex2, _rowCells(5), _columnIndex2, _heSection)
+                    Call ReportPrinter.WriteRow(StringTable.GetString(204463), 0, _rowCells(1), _columnIndex2, _rowCells(2), _columnIndex2, _rowCells(3), _columnIndex2, _rowCells(4), _columnIndex2, _rowCells(5), _columnIndex2, _heSection)
                 End If
 
 
@@ -80,9 +80,9 @@ Namespace Reporting
                 _rowCells(5) = .wMLE.Scale.Upper
 
                 If _dataSet.ParamLabelFlag >= 1 Then
-                    Call ReportPrinter.Invoke(StringTable.GetString(20159), 0, _rowCells(1), _columnIndex2, _rowCells(2), _columnIndex2, _rowCells(3), _columnIndex2, _rowCells(4), _columnIndex2, _rowCells(5), _columnIndex2, _heSection)
+                    Call ReportPrinter.WriteRow(StringTable.GetString(20159), 0, _rowCells(1), _columnIndex2, _rowCells(2), _columnIndex2, _rowCells(3), _columnIndex2, _rowCells(4), _columnIndex2, _rowCells(5), _columnIndex2, _heSection)
                 Else
-                    Call ReportPrinter.Invoke(StringTable.GetString(843224), 0, _rowCells(1), _columnIndex2, _rowCells(2), _columnIndex2, _rowCells(3), _columnIndex2, _rowCells(4), _columnIndex2, _rowCells(5), _columnIndex2, _heSection)
+                    Call ReportPrinter.WriteRow(StringTable.GetString(843224), 0, _rowCells(1), _columnIndex2, _rowCells(2), _columnIndex2, _rowCells(3), _columnIndex2, _rowCells(4), _columnIndex2, _rowCells(5), _columnIndex2, _heSection)
                 End If
 
 
@@ -92,7 +92,7 @@ Namespace Reporting
 
                 ' Only cells 1 and 2 are set for the threshold, so the standard error and limit
                 ' columns are passed Nothing.
-                Call ReportPrinter.Invoke(StringTable.GetString(1019331), 0, _rowCells(1), _columnIndex2, _rowCells(2), _columnIndex2, _rowCells(3), _columnIndex2, _rowCells(4), _columnIndex2, _rowCells(5), _columnIndex2, _heSection)
+                Call ReportPrinter.WriteRow(StringTable.GetString(1019331), 0, _rowCells(1), _columnIndex2, _rowCells(2), _columnIndex2, _rowCells(3), _columnIndex2, _rowCells(4), _columnIndex2, _rowCells(5), _columnIndex2, _heSection)
 
 
                 ' The probability-plot cell is left empty, so the log-likelihood appears only in

@@ -60,9 +60,9 @@ Partial Friend NotInheritable Class XbarChartCalculator
 		' There are two heading rows, the first without underline and the second underlined. Each
 		' has nine cells to match the row writes in the loop.
 		HeadKind.Underline = 0
-        ReportPrinter.Invoke(_messages(7), 0, _messages(8), 0, _messages(105), 0, _messages(107), 0, _messages(106), 0, _messages(105), 0, _messages(107), 0, _messages(106), 0, _messages(109), 0, HeadKind)
+        ReportPrinter.WriteRow(_messages(7), 0, _messages(8), 0, _messages(105), 0, _messages(107), 0, _messages(106), 0, _messages(105), 0, _messages(107), 0, _messages(106), 0, _messages(109), 0, HeadKind)
         HeadKind.Underline = -1
-        ReportPrinter.Invoke(_messages(104), 0, _messages(104), 0, _messages(38), 0, _messages(38), 0, _messages(38), 0, _messages(108), 0, _messages(108), 0, _messages(108), 0, _messages(115), 0, HeadKind)
+        ReportPrinter.WriteRow(_messages(104), 0, _messages(104), 0, _messages(38), 0, _messages(38), 0, _messages(38), 0, _messages(108), 0, _messages(108), 0, _messages(108), 0, _messages(115), 0, HeadKind)
 		ReportPrinter.ApplyFormatting(HeadKind, 0, 0)
 		ReportPrinter.ApplyTabStops(_rulers(8), HeadKind)
 		
@@ -143,7 +143,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
                 Ductility = 100.0# * _parameters.Freq(_rowIndex, Threshold) / _parameters.capcount(_rowIndex) - 100.0# * Delta
                 Values(8) = ValueFormatter.FormatValue(Ductility, StringTable.GetString(907501))
                 Values(9) = ValueFormatter.FormatValue(Shear, StringTable.GetString(894086))
-                ReportPrinter.Invoke(Values(1), StepIndex, Values(2), StepIndex, Values(3), StepIndex, Values(4), StepIndex, Values(5), StepIndex, Values(6), StepIndex, Values(7), StepIndex, Values(8), StepIndex, Values(9), StepIndex, HeadKind)
+                ReportPrinter.WriteRow(Values(1), StepIndex, Values(2), StepIndex, Values(3), StepIndex, Values(4), StepIndex, Values(5), StepIndex, Values(6), StepIndex, Values(7), StepIndex, Values(8), StepIndex, Values(9), StepIndex, HeadKind)
             Next
         Else
             Axial = 0.0#
@@ -161,7 +161,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
         Values(8) = ValueFormatter.FormatValue(0, StringTable.GetString(907501))
         Values(9) = ValueFormatter.FormatValue(Axial, StringTable.GetString(894086))
 
-        ReportPrinter.Invoke(_messages(48), 0, StringTable.GetString(50054), 0, Values(3), StepIndex, Values(4), StepIndex, Values(5), StepIndex, Values(6), StepIndex, Values(7), StepIndex, Values(8), StepIndex, Values(9), StepIndex, HeadKind)
+        ReportPrinter.WriteRow(_messages(48), 0, StringTable.GetString(50054), 0, Values(3), StepIndex, Values(4), StepIndex, Values(5), StepIndex, Values(6), StepIndex, Values(7), StepIndex, Values(8), StepIndex, Values(9), StepIndex, HeadKind)
 		ReportPrinter.WriteBlankLine(HeadKind)
 
         ' Degrees of freedom are the pools closed minus one, less one more for each of mean and

@@ -86,7 +86,7 @@ Partial Friend NotInheritable Class ZinbReportWriter
     Private Sub WriteReport(ByRef d As FENBEFEN.ZINBRegSumType, ByRef m As FENBEFEN.ZINBSubModelType)
         ReportSettings.PageLayout.OutputWidth = 8
         OpenSection(10, _labels(10), _rulers(2))
-        ReportPrinter.Invoke(_labels(10), 0, ValueFormatter.FormatValue(d.Pearson, NumberFormats(6)), CellSpacing, ValueFormatter.FormatValue(d.DevP, NumberFormats(6)), CellSpacing, ValueFormatter.FormatValue(m.AIC1, NumberFormats(6)), CellSpacing, ValueFormatter.FormatValue(d.LogLike0, NumberFormats(6)), CellSpacing, Report)
+        ReportPrinter.WriteRow(_labels(10), 0, ValueFormatter.FormatValue(d.Pearson, NumberFormats(6)), CellSpacing, ValueFormatter.FormatValue(d.DevP, NumberFormats(6)), CellSpacing, ValueFormatter.FormatValue(m.AIC1, NumberFormats(6)), CellSpacing, ValueFormatter.FormatValue(d.LogLike0, NumberFormats(6)), CellSpacing, Report)
         ReportPrinter.WriteSectionBreaks(Report)
     End Sub
 
@@ -100,12 +100,12 @@ Partial Friend NotInheritable Class ZinbReportWriter
             If _linesOnPage = 0 Then
                 OpenSection(8, _labels(8), _rulers(9))
                 ReportPrinter.ApplyFormatting(Report, 1, 1)
-                ReportPrinter.Invoke(StringTable.GetString(553675), 0, d.Mdl(0).YName, 0, StringTable.GetString(1341745), 0, StringTable.GetString(1341760), 0, StringTable.GetString(1327717), 0, Report)
+                ReportPrinter.WriteRow(StringTable.GetString(553675), 0, d.Mdl(0).YName, 0, StringTable.GetString(1341745), 0, StringTable.GetString(1341760), 0, StringTable.GetString(1327717), 0, Report)
                 ReportPrinter.ApplyFormatting(Report, 0, 0)
             End If
             _linesOnPage += 1
             With ResultRows(row)
-                ReportPrinter.Invoke(.Status, 0, ValueFormatter.FormatValue(.Tolerance, NumberFormats(7)), CellSpacing, ValueFormatter.FormatValue(.Median, NumberFormats(9)), CellSpacing, ValueFormatter.FormatValue(.Residual, NumberFormats(9)), CellSpacing, ValueFormatter.FormatValue(.Variance, NumberFormats(9)), CellSpacing, Report)
+                ReportPrinter.WriteRow(.Status, 0, ValueFormatter.FormatValue(.Tolerance, NumberFormats(7)), CellSpacing, ValueFormatter.FormatValue(.Median, NumberFormats(9)), CellSpacing, ValueFormatter.FormatValue(.Residual, NumberFormats(9)), CellSpacing, ValueFormatter.FormatValue(.Variance, NumberFormats(9)), CellSpacing, Report)
             End With
             If _linesOnPage = ReportSettings.PageLayout.PageLimit Then _linesOnPage = 0
         Next row

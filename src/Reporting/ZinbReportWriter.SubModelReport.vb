@@ -71,9 +71,9 @@ Namespace Reporting
                     Dim ColAtt As ReportTypes.RulerType
                     ReportPrinter.BuildRulerFromSpacing(ColAtt, CellSpacing, ColWordsCol, ColAttCol)
                     ReportPrinter.ApplyTabStops(ColAtt, Report)
-                    ReportPrinter.Invoke(StringTable.GetString(892831), 0, StringTable.GetString(951361), 0, StringTable.GetString(1072447), 0, StringTable.GetString(416322) & Summary.CcStr & StringTable.GetString(29085), 0, StringTable.GetString(416393) & Summary.CcStr & StringTable.GetString(29085), 0, Report)
-                    ReportPrinter.Invoke(StringTable.GetString(892831), 0, StringTable.GetString(821983), 0, StringTable.GetString(951446), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, Report)
-                    ReportPrinter.Invoke(StringTable.GetString(796405), 0, StringTable.GetString(951488), 0, StringTable.GetString(951543), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, Report)
+                    ReportPrinter.WriteRow(StringTable.GetString(892831), 0, StringTable.GetString(951361), 0, StringTable.GetString(1072447), 0, StringTable.GetString(416322) & Summary.CcStr & StringTable.GetString(29085), 0, StringTable.GetString(416393) & Summary.CcStr & StringTable.GetString(29085), 0, Report)
+                    ReportPrinter.WriteRow(StringTable.GetString(892831), 0, StringTable.GetString(821983), 0, StringTable.GetString(951446), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, Report)
+                    ReportPrinter.WriteRow(StringTable.GetString(796405), 0, StringTable.GetString(951488), 0, StringTable.GetString(951543), 0, StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, Report)
                     'This command finalizes the heading
                     ReportPrinter.ApplyFormatting(Report, 0, 0)
 
@@ -146,10 +146,10 @@ Namespace Reporting
                         'Write the long x name and then write the rest of the
                         'table with a blank x name
                         ReportPrinter.WriteCells(_rowValues(1), 0, Report)
-                        ReportPrinter.Invoke("", 0, _rowValues(2), CellSpacing, _rowValues(3), CellSpacing, _rowValues(4), CellSpacing, _rowValues(5), CellSpacing, Report)
+                        ReportPrinter.WriteRow("", 0, _rowValues(2), CellSpacing, _rowValues(3), CellSpacing, _rowValues(4), CellSpacing, _rowValues(5), CellSpacing, Report)
                     Else
                         'Write the rest of the table with the X name
-                        ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), CellSpacing, _rowValues(3), CellSpacing, _rowValues(4), CellSpacing, _rowValues(5), CellSpacing, Report)
+                        ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), CellSpacing, _rowValues(3), CellSpacing, _rowValues(4), CellSpacing, _rowValues(5), CellSpacing, Report)
                     End If
                 End If
 

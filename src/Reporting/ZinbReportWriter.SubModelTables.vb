@@ -39,12 +39,12 @@ Partial Friend NotInheritable Class ZinbReportWriter
                 ReportPrinter.WriteSectionTitle(StringTable.GetString(867281), 0, Report)
                 ReportPrinter.WriteBlankLine(Report)
                 ReportPrinter.ApplyTabStops(_rulers(8), Report)
-                ReportPrinter.Invoke(StringTable.GetString(840588), 0, _
+                ReportPrinter.WriteRow(StringTable.GetString(840588), 0, _
                     StringTable.GetString(843027), 0, _
                     StringTable.GetString(1073079), 0, _
                     "", 0, _
                     "", 0, Report)
-                ReportPrinter.Invoke(StringTable.GetString(951249), 0, _
+                ReportPrinter.WriteRow(StringTable.GetString(951249), 0, _
                     StringTable.GetString(843034), 0, _
                     StringTable.GetString(650404), 0, _
                     StringTable.GetString(950567), 0, _
@@ -89,7 +89,7 @@ Partial Friend NotInheritable Class ZinbReportWriter
 
             End If
 
-            ReportPrinter.Invoke(_rowValues(1), 0, _
+            ReportPrinter.WriteRow(_rowValues(1), 0, _
                 _rowValues(2), CellSpacing, _
                 _rowValues(3), CellSpacing, _
                 _rowValues(4), CellSpacing, _

@@ -72,7 +72,7 @@ Namespace Reporting
                 If D.Mdl(0).FPos > 0 Then
                     H = StringTable.GetString(1342234)
                 End If
-                ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), CellSpacing, _rowValues(3), CellSpacing, _rowValues(4), CellSpacing, H, 0, Report)
+                ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), CellSpacing, _rowValues(3), CellSpacing, _rowValues(4), CellSpacing, H, 0, Report)
             End If
 
 
