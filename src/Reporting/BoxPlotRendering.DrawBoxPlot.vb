@@ -604,10 +604,10 @@ Partial Module BoxPlotRendering
                     Exit Sub
                 End If
 
-                Call LineStyles.DrawFrame(-1, bp.Axis(bp.Meta.LoVert), bp.Meta, g)
-                Call LineStyles.DrawFrame(-1, bp.Axis(bp.Meta.HiVert), bp.Meta, g)
-                Call LineStyles.DrawFrame(-1, bp.Axis(bp.Meta.HiHort), bp.Meta, g)
-                Call LineStyles.DrawFrame(-1, bp.Axis(bp.Meta.LoHort), bp.Meta, g)
+                Call PlotShapeDrawer.DrawAxis(-1, bp.Axis(bp.Meta.LoVert), bp.Meta, g)
+                Call PlotShapeDrawer.DrawAxis(-1, bp.Axis(bp.Meta.HiVert), bp.Meta, g)
+                Call PlotShapeDrawer.DrawAxis(-1, bp.Axis(bp.Meta.HiHort), bp.Meta, g)
+                Call PlotShapeDrawer.DrawAxis(-1, bp.Axis(bp.Meta.LoHort), bp.Meta, g)
 
 #End Region
 #Region " Draw Objects In Order"
@@ -644,11 +644,11 @@ Partial Module BoxPlotRendering
                             ShowHortGrid = False
                             If bp.Axis(bp.Meta.HiHort).GridMajor.Active <> 0 Then ShowHortGrid = True
                             If bp.Axis(bp.Meta.HiHort).GridMinor.Active <> 0 Then ShowHortGrid = True
-                            If ShowHortGrid Then Call LineStyles.DrawFrame(2, bp.Axis(bp.Meta.HiHort), bp.Meta, g)
+                            If ShowHortGrid Then Call PlotShapeDrawer.DrawAxis(2, bp.Axis(bp.Meta.HiHort), bp.Meta, g)
                             If Not ShowHortGrid Then
                                 If bp.Axis(bp.Meta.LoHort).GridMajor.Active <> 0 Then ShowHortGrid = True
                                 If bp.Axis(bp.Meta.LoHort).GridMinor.Active <> 0 Then ShowHortGrid = True
-                                If ShowHortGrid Then Call LineStyles.DrawFrame(2, bp.Axis(bp.Meta.LoHort), bp.Meta, g)
+                                If ShowHortGrid Then Call PlotShapeDrawer.DrawAxis(2, bp.Axis(bp.Meta.LoHort), bp.Meta, g)
                             End If
                             Call LineStyles.DrawExtraLines(0, bp.Meta, bp.NumExtraLines, bp.ExtraLines, bp.ExtraLineAddEnds, bp.Axis(bp.Meta.LoVert), bp.Axis(bp.Meta.HiHort), g)
                         Case 3
@@ -657,16 +657,16 @@ Partial Module BoxPlotRendering
                             ShowVertGrid = False
                             If bp.Axis(bp.Meta.LoVert).GridMajor.Active <> 0 Then ShowVertGrid = True
                             If bp.Axis(bp.Meta.LoVert).GridMinor.Active <> 0 Then ShowVertGrid = True
-                            If ShowVertGrid Then Call LineStyles.DrawFrame(3, bp.Axis(bp.Meta.LoVert), bp.Meta, g)
+                            If ShowVertGrid Then Call PlotShapeDrawer.DrawAxis(3, bp.Axis(bp.Meta.LoVert), bp.Meta, g)
                             If Not ShowVertGrid Then
                                 If bp.Axis(bp.Meta.HiVert).GridMajor.Active <> 0 Then ShowVertGrid = True
                                 If bp.Axis(bp.Meta.HiVert).GridMinor.Active <> 0 Then ShowVertGrid = True
-                                If ShowVertGrid Then Call LineStyles.DrawFrame(3, bp.Axis(bp.Meta.HiVert), bp.Meta, g)
+                                If ShowVertGrid Then Call PlotShapeDrawer.DrawAxis(3, bp.Axis(bp.Meta.HiVert), bp.Meta, g)
                             End If
                             Call LineStyles.DrawExtraLines(1, bp.Meta, bp.NumExtraLines, bp.ExtraLines, bp.ExtraLineAddEnds, bp.Axis(bp.Meta.LoVert), bp.Axis(bp.Meta.HiHort), g)
                         Case 4
-                            If bp.Axis(bp.Meta.HiHort).Line.Active = 1 Then Call LineStyles.DrawFrame(4, bp.Axis(bp.Meta.HiHort), bp.Meta, g)
-                            If bp.Axis(bp.Meta.LoHort).Line.Active = 1 Then Call LineStyles.DrawFrame(4, bp.Axis(bp.Meta.LoHort), bp.Meta, g)
+                            If bp.Axis(bp.Meta.HiHort).Line.Active = 1 Then Call PlotShapeDrawer.DrawAxis(4, bp.Axis(bp.Meta.HiHort), bp.Meta, g)
+                            If bp.Axis(bp.Meta.LoHort).Line.Active = 1 Then Call PlotShapeDrawer.DrawAxis(4, bp.Axis(bp.Meta.LoHort), bp.Meta, g)
                         Case 5
                             ' Horizontal tick labels are reversed only in orientation 0, and only
                             ' when ReverseGroupAxisOrder is set.
@@ -683,14 +683,14 @@ Partial Module BoxPlotRendering
                             ShowHortTicks = False
                             If bp.Axis(bp.Meta.HiHort).TickMajor.Active <> 0 Then ShowHortTicks = True
                             If bp.Axis(bp.Meta.HiHort).TickMinor.Active <> 0 Then ShowHortTicks = True
-                            If ShowHortTicks Then Call LineStyles.DrawFrame(6, bp.Axis(bp.Meta.HiHort), bp.Meta, g)
+                            If ShowHortTicks Then Call PlotShapeDrawer.DrawAxis(6, bp.Axis(bp.Meta.HiHort), bp.Meta, g)
                             ShowHortTicks = False
                             If bp.Axis(bp.Meta.LoHort).TickMajor.Active <> 0 Then ShowHortTicks = True
                             If bp.Axis(bp.Meta.LoHort).TickMinor.Active <> 0 Then ShowHortTicks = True
-                            If ShowHortTicks Then Call LineStyles.DrawFrame(6, bp.Axis(bp.Meta.LoHort), bp.Meta, g)
+                            If ShowHortTicks Then Call PlotShapeDrawer.DrawAxis(6, bp.Axis(bp.Meta.LoHort), bp.Meta, g)
                         Case 7
-                            If bp.Axis(bp.Meta.LoVert).Line.Active = 1 Then Call LineStyles.DrawFrame(7, bp.Axis(bp.Meta.LoVert), bp.Meta, g)
-                            If bp.Axis(bp.Meta.HiVert).Line.Active = 1 Then Call LineStyles.DrawFrame(7, bp.Axis(bp.Meta.HiVert), bp.Meta, g)
+                            If bp.Axis(bp.Meta.LoVert).Line.Active = 1 Then Call PlotShapeDrawer.DrawAxis(7, bp.Axis(bp.Meta.LoVert), bp.Meta, g)
+                            If bp.Axis(bp.Meta.HiVert).Line.Active = 1 Then Call PlotShapeDrawer.DrawAxis(7, bp.Axis(bp.Meta.HiVert), bp.Meta, g)
                         Case 8
                             ' Vertical tick labels are reversed only in orientation 1, and only
                             ' when ReverseGroupAxisOrder is not set.
@@ -705,11 +705,11 @@ Partial Module BoxPlotRendering
                             ShowVertTicks = False
                             If bp.Axis(bp.Meta.LoVert).TickMajor.Active <> 0 Then ShowVertTicks = True
                             If bp.Axis(bp.Meta.LoVert).TickMinor.Active <> 0 Then ShowVertTicks = True
-                            If ShowVertTicks Then Call LineStyles.DrawFrame(9, bp.Axis(bp.Meta.LoVert), bp.Meta, g)
+                            If ShowVertTicks Then Call PlotShapeDrawer.DrawAxis(9, bp.Axis(bp.Meta.LoVert), bp.Meta, g)
                             ShowVertTicks = False
                             If bp.Axis(bp.Meta.HiVert).TickMajor.Active <> 0 Then ShowVertTicks = True
                             If bp.Axis(bp.Meta.HiVert).TickMinor.Active <> 0 Then ShowVertTicks = True
-                            If ShowVertTicks Then Call LineStyles.DrawFrame(9, bp.Axis(bp.Meta.HiVert), bp.Meta, g)
+                            If ShowVertTicks Then Call PlotShapeDrawer.DrawAxis(9, bp.Axis(bp.Meta.HiVert), bp.Meta, g)
                         Case 10
                             Call DrawBoxElements(10, bp, YVals, YOrder, GroupStart, BoxLabels, DensityTrace, DensityPoints, Summaries, g)
                         Case 11
@@ -741,12 +741,12 @@ Partial Module BoxPlotRendering
                             'ADD DOT PLOT
                             If bp.Box.ShowDotPlot <> 0 Then Call DrawBoxElements(13, bp, YVals, YOrder, GroupStart, BoxLabels, DensityTrace, DensityPoints, Summaries, g)
                         Case 18
-                            If bp.NumLines > 0 Then Call LineStyles.DrawMissingLines(bp.Meta.Rotated, bp.NumLines, bp.Line, bp.Meta, bp.Axis(bp.Meta.LoVert), bp.Axis(bp.Meta.HiHort), g)
+                            If bp.NumLines > 0 Then Call PlotShapeDrawer.DrawActiveLines(bp.Meta.Rotated, bp.NumLines, bp.Line, bp.Meta, bp.Axis(bp.Meta.LoVert), bp.Axis(bp.Meta.HiHort), g)
                         Case 19
                             If bp.ExtraSymbols.NumRefs > 0 Then Call DrawExtraSymbols(bp, g)
                         Case 20
                             For z = 1 To bp.Labs.NumComments
-                                Call LineStyles.DrawP3Labels(bp.Meta.Rotated, bp.Labs.Comments(z), bp.Axis(bp.Meta.LoVert), bp.Axis(bp.Meta.LoHort), bp.Meta, g)
+                                Call PlotShapeDrawer.DrawComment(bp.Meta.Rotated, bp.Labs.Comments(z), bp.Axis(bp.Meta.LoVert), bp.Axis(bp.Meta.LoHort), bp.Meta, g)
                             Next z
                         Case 21
                             If bp.Legend.ShowLegend <> 0 Then Call DrawLegend(bp, g)

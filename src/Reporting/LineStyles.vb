@@ -5,11 +5,6 @@ Namespace Reporting
 ''' </summary>
 Module LineStyles
 
-    ''' <summary>One part of an axis (see PlotShapeDrawer.DrawAxis).</summary>
-    Sub DrawFrame(ByVal part As Integer, ByRef axis As ScatterPlots.AxisParmsType, ByVal meta As ScatterPlots.MetaType, ByRef g As Graphics)
-        PlotShapeDrawer.DrawAxis(part, axis, meta, g)
-    End Sub
-
     ''' <summary>The size of the tick labels of an axis, at least minimumWidth wide.</summary>
     Sub ActuallyCalculateAxisText(ByRef axis As ScatterPlots.AxisParmsType, ByRef g As Graphics, ByVal minimumWidth As Double)
         Dim widest As String = ""
@@ -27,14 +22,6 @@ Module LineStyles
 
     Sub DrawExtraLines(ByVal direction As Integer, ByVal meta As ScatterPlots.MetaType, ByVal numLines As Integer, ByVal lines() As ScatterPlots.ExtraLineStructure, ByVal addEnds() As ScatterPlots.LineAddEndsType, ByVal verticalAxis As ScatterPlots.AxisParmsType, ByVal horizontalAxis As ScatterPlots.AxisParmsType, ByRef g As Graphics)
         PieChartRenderer.DrawExtraLines(direction, meta, numLines, lines, addEnds, verticalAxis, horizontalAxis, g)
-    End Sub
-
-    Sub DrawMissingLines(ByVal rotated As Boolean, ByVal numLines As Integer, ByVal lines() As ScatterPlots.ActiveLineStructure, ByVal meta As ScatterPlots.MetaType, ByVal yAxis As ScatterPlots.AxisParmsType, ByVal xAxis As ScatterPlots.AxisParmsType, ByRef g As Graphics)
-        PlotShapeDrawer.DrawActiveLines(rotated, numLines, lines, meta, yAxis, xAxis, g)
-    End Sub
-
-    Sub DrawP3Labels(ByVal rotated As Boolean, ByVal comment As ScatterPlots.TextLineStructure, ByVal yAxis As ScatterPlots.AxisParmsType, ByVal xAxis As ScatterPlots.AxisParmsType, ByVal meta As ScatterPlots.MetaType, ByRef g As Graphics)
-        PlotShapeDrawer.DrawComment(rotated, comment, yAxis, xAxis, meta, g)
     End Sub
 
     Sub DrawConnectSub(ByVal kind As Integer, ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer, ByVal line As ScatterPlots.LineGroupsStructure, ByRef g As Graphics)
