@@ -34,7 +34,7 @@ Namespace Reporting
             ' at GroupCount + 1 for any other member that reads it.
             For ColumnWidth = 1 To Parameters2.GroupCount
                 ' The response variable gets no heading or labels of its own.
-                If ColumnWidth <> Parameters2.ResponseVarIndex Then
+                If ColumnWidth <> Parameters2.RefGroup Then
                     ReportPrinter.ApplyFormatting(HeTestKind, 1, 1)
                     label = _rowLabels(ColumnWidth)
                     ReportPrinter.WriteCells(StringTable.GetString(1110240) & _
@@ -75,7 +75,7 @@ Namespace Reporting
             ' Same per-variable layout as ShowCoefficientLabels. Here a blank line separates the
             ' heading from Parameters2.CoefficientText.
             For ColumnWidth = 1 To Parameters2.GroupCount
-                If ColumnWidth <> Parameters2.ResponseVarIndex Then
+                If ColumnWidth <> Parameters2.RefGroup Then
                     ReportPrinter.ApplyFormatting(HeTestKind, 1, 1)
                     label = _rowLabels(ColumnWidth)
                     ReportPrinter.WriteCells(StringTable.GetString(1110240) & _

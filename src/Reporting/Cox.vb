@@ -331,7 +331,7 @@ Partial Module Cox
         ''' The logistic reports read what the engine computes under these names: the groups'
         ''' weights and counts (GroupWeights, GroupCounts, index 0 the totals), the intercept-only
         ''' log-likelihood (LogLikeNull), the cutoffs of the classification table (Cutoffs, 1 To
-        ''' NumCutoffs + 1), the fitted equations (Equations) and the reference group (RefGroup).
+        ''' NumCutoffs + 1) and the fitted equations (Equations).
         ''' </summary>
         ReadOnly Property Weights As Double()
             Get
@@ -367,11 +367,6 @@ Partial Module Cox
         ReadOnly Property CoefficientText As String()
             Get
                 Return Equations
-            End Get
-        End Property
-        ReadOnly Property ResponseVarIndex As Integer
-            Get
-                Return RefGroup
             End Get
         End Property
     End Structure
