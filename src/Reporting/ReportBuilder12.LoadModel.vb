@@ -391,7 +391,7 @@ Namespace Reporting
                     If Not (_dataSet.ReportData.Intercept = 1 And _dataSet.CurrentX = 1) Then
                         ' Lets the form process pending events between plots.
                         ProgressReporter.DoEvents()
-                        FillPlotData(_dataSet.CurrentX, 3, 104, 105, 9)
+                        WritePredictionPlot(_dataSet.CurrentX, 3, 104, 105, 9)
                     End If
                 Next
             End If
@@ -403,7 +403,7 @@ Namespace Reporting
                     _dataSet.CurrentX = _subModel.ActiveIndex(_colorIndex)
                     If Not (_dataSet.ReportData.Intercept = 1 And _dataSet.CurrentX = 1) Then
                         ProgressReporter.DoEvents()
-                        FillPlotData(_dataSet.CurrentX, 0, 108, 109, 9)
+                        WritePredictionPlot(_dataSet.CurrentX, 0, 108, 109, 9)
                     End If
                 Next
             End If
@@ -415,7 +415,7 @@ Namespace Reporting
                     _dataSet.CurrentX = _subModel.ActiveIndex(_colorIndex)
                     If Not (_dataSet.ReportData.Intercept = 1 And _dataSet.CurrentX = 1) Then
                         ProgressReporter.DoEvents()
-                        FillPlotData(_dataSet.CurrentX, 1, 108, 109, 9)
+                        WritePredictionPlot(_dataSet.CurrentX, 1, 108, 109, 9)
                     End If
                 Next
             End If
@@ -427,14 +427,14 @@ Namespace Reporting
                     _dataSet.CurrentX = _subModel.ActiveIndex(_colorIndex)
                     If Not (_dataSet.ReportData.Intercept = 1 And _dataSet.CurrentX = 1) Then
                         ProgressReporter.DoEvents()
-                        FillPlotData(_dataSet.CurrentX, 2, 108, 109, 9)
+                        WritePredictionPlot(_dataSet.CurrentX, 2, 108, 109, 9)
                     End If
                 Next
             End If
 
-            If (_bandItems(128).ParagraphValues(0) = 1) Then WriteResidualPlots()
-            If (_bandItems(138).ParagraphValues(0) = 1) Then WriteSurvivalPlots()
-            If (_bandItems(139).ParagraphValues(0) = 1) Then WriteHazardPlots()
+            If (_bandItems(128).ParagraphValues(0) = 1) Then WriteRocCurve()
+            If (_bandItems(138).ParagraphValues(0) = 1) Then WriteSensitivitySpecificityPlot()
+            If (_bandItems(139).ParagraphValues(0) = 1) Then WriteSensitivitySumPlot()
 
             If (_bootstrapCount > 0) Then
                 _report.FirstSectionTitle = 1

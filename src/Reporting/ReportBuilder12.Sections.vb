@@ -83,22 +83,22 @@ Partial Friend NotInheritable Class ReportBuilder12
     ''' Pearson residual, 3 the log odds against the reference group. The plot settings are slot
     ''' settingsSlot, the editing switch slot editSlot; the picture is counted in _bootstrapCount.
     ''' </summary>
-    Private Sub FillPlotData(ByVal column As Integer, ByVal kind As Integer, ByVal settingsSlot As Integer, ByVal editSlot As Integer, ByVal titleSlot As Integer)
+    Private Sub WritePredictionPlot(ByVal column As Integer, ByVal kind As Integer, ByVal settingsSlot As Integer, ByVal editSlot As Integer, ByVal titleSlot As Integer)
         LogLinearModelHelpers.WritePredictionPlot(_dataSet, _observations, column, kind, _noteLines(titleSlot), _dataSet.ReportData.VLab(_dataSet.ResponseIndex), CInt(_bandItems(editSlot).ParagraphValues(0)), _bandItems(settingsSlot).ParagraphValues(0), _bootstrapCount, _plotLabels, _panelForm)
     End Sub
 
     ''' <summary>The ROC curve of each group: sensitivity against 1 - specificity over the cutoffs.</summary>
-    Private Sub WriteResidualPlots()
+    Private Sub WriteRocCurve()
         CutoffPlot(Function(sensitivity, specificity, cutoff) 1 - specificity, Function(sensitivity, specificity) {sensitivity})
     End Sub
 
     ''' <summary>Sensitivity and specificity of each group against the cutoff.</summary>
-    Private Sub WriteSurvivalPlots()
+    Private Sub WriteSensitivitySpecificityPlot()
         CutoffPlot(Function(sensitivity, specificity, cutoff) cutoff, Function(sensitivity, specificity) {sensitivity, specificity})
     End Sub
 
     ''' <summary>The sum of sensitivity and specificity of each group against the cutoff.</summary>
-    Private Sub WriteHazardPlots()
+    Private Sub WriteSensitivitySumPlot()
         CutoffPlot(Function(sensitivity, specificity, cutoff) cutoff, Function(sensitivity, specificity) {sensitivity + specificity})
     End Sub
 
