@@ -206,8 +206,8 @@ Public Sub ImportFilter(ByRef Filter1 As ImportModels.FilterType)
 			End Try
 		End If
 	End With
-	' Reached even when the dialog is cancelled, so Close runs only when Installed is set.
-	If EF.Installed Then
+	' Reached even when the dialog is cancelled, so Close runs only when IsOpen is set.
+	If EF.IsOpen Then
 		Dim B As Boolean
 		B = EF.Close
 	End If

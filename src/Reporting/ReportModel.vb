@@ -152,7 +152,7 @@ Partial Module ReportModel
         Private _writer As IO.StreamWriter
 
         ''' <summary>True while a file is open.</summary>
-        Public ReadOnly Property Installed As Boolean
+        Public ReadOnly Property IsOpen As Boolean
             Get
                 Return _reader IsNot Nothing OrElse _writer IsNot Nothing
             End Get
@@ -178,7 +178,7 @@ Partial Module ReportModel
 
         ''' <summary>Closes the open file, if any. Returns False when nothing was open.</summary>
         Public Function Close() As Boolean
-            Dim wasOpen As Boolean = Installed
+            Dim wasOpen As Boolean = IsOpen
             If _reader IsNot Nothing Then _reader.Dispose()
             If _writer IsNot Nothing Then _writer.Dispose()
             _reader = Nothing
