@@ -68,10 +68,5 @@ Module DataTypeComparer
         Return (sorted(n \ 2 - 1) + sorted(n \ 2)) / 2
     End Function
 
-    ''' <summary>The number an observation label holds.</summary>
-    Function GetIndex(ByVal text As String) As Double
-        Return MathHelper.ReadDouble(text)
-    End Function
-
 End Module
 End Namespace

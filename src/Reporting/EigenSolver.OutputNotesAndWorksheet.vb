@@ -151,7 +151,7 @@ Partial Module EigenSolver
                     MyObs(j) = j
                 End If
             Else
-                MyObs(j) = DataTypeComparer.GetIndex(TStat.ObsValues(j))
+                MyObs(j) = MathHelper.ReadDouble(TStat.ObsValues(j))
             End If
         Next
 

@@ -174,9 +174,6 @@ Partial Module ReportPrinter
 			End If
 		Next index
 	End Sub
-	Sub Flush(state As ReportTypes.HeType)
-		WriteBlankLine(state)
-	End Sub
 	Sub WriteCells(value As Object, kind As ReportTypes.CellKind, state As ReportTypes.HeType)
 		Dim values(1) As Object, kinds(1) As ReportTypes.CellKind
 		values(1) = value
