@@ -12,7 +12,7 @@ Module BrentSolver
     ''' Fills the two group sizes of a score table from its cells (successes and failures of each
     ''' group) and marks the margins as filled.
     ''' </summary>
-    Sub InitTable(ByRef table As SectionVariable.P2TableType)
+    Sub FillMargins(ByRef table As SectionVariable.P2TableType)
         table.N1 = table.Cell11 + table.Cell12
         table.N2 = table.Cell21 + table.Cell22
         table.MarginsSet = 1
@@ -21,14 +21,6 @@ Module BrentSolver
     ''' <summary>Clears a hypothesis row before its settings are copied in.</summary>
     Sub InitTable(ByRef row As CategoryModels.HypothesisRowType)
         row = New CategoryModels.HypothesisRowType
-    End Sub
-
-    Sub CalcTable(ByRef table As SectionVariable.P2TableType)
-        InitTable(table)
-    End Sub
-
-    Sub InitT(ByRef table As SectionVariable.P2TableType)
-        InitTable(table)
     End Sub
 
     ''' <summary>Log of the binomial coefficient (total over count).</summary>

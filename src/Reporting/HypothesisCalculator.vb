@@ -43,7 +43,7 @@ Module HypothesisCalculator
     ''' </summary>
     Sub ComputeConfidenceLimits(ByVal kind As Integer, ByRef score As SectionVariable.P2ScoreType)
         Dim t As SectionVariable.P2TableType = score.T
-        BrentSolver.InitTable(t)
+        BrentSolver.FillMargins(t)
         score.T = t
         Dim n1 As Double = t.N1, n2 As Double = t.N2
         If n1 <= 0 OrElse n2 <= 0 Then

@@ -45,7 +45,7 @@ Partial Friend Module OddsRatioCalculator
         P2.T.Value = 0.0#
         P2.TType = 1
         P2.NFlag = 0
-        BrentSolver.CalcTable(P2.T)
+        BrentSolver.FillMargins(P2.T)
         ccount = 0
 
         'Check for computability problems
@@ -575,7 +575,7 @@ L_2:
                 PSR.yHi = MathHelper.Min(0.9999999999, 1.0 / P2.OddsRatio)
         End Select
 
-        BrentSolver.CalcTable(P2.T)
+        BrentSolver.FillMargins(P2.T)
 
         Dim Msg As String
         Dim Yield As Double

@@ -274,12 +274,12 @@ Partial Module OddsRatioCalculator
         ' Every band stores at most NumBins * NumSteps points from index 1, so the arrays always
         ' fit. For example, 10 bins and 3 steps use at most 30 of the 42 slots.
         Dim maxCount As Integer = (obj.NumBins + 4) * obj.NumSteps
-        ' These fields are cleared before InitT so that nothing from an earlier run carries into
+        ' These fields are cleared before FillMargins so that nothing from an earlier run carries into
         ' this one.
         obj.T.Alpha = 0
         obj.TType = 0
         obj.NFlag = 0
-        BrentSolver.InitT(obj.T)
+        BrentSolver.FillMargins(obj.T)
         ' The first lower search starts just inside -1 and ends at mean minus standard error.
         testS = -0.9999999999
         ci = obj.T.Mean - obj.T.StdError

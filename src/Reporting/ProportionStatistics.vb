@@ -647,7 +647,7 @@ StepStage:
             Dim p2Root As Double
             Dim p2Hat As Double = count2 / n2
 
-            If score.T.MarginsSet = 0 Then BrentSolver.InitTable(score.T)
+            If score.T.MarginsSet = 0 Then BrentSolver.FillMargins(score.T)
 
             ' A table of one observation or none leaves DY at 0. The guard also keeps total - 1.0
             ' positive for the factor in case 1.
@@ -764,7 +764,7 @@ StepStage:
             'Call with testKind equal to 0 for the difference and another value for the ratio.
 
             score.T.MarginsSet = 0
-            BrentSolver.InitTable(score.T)
+            BrentSolver.FillMargins(score.T)
 
             If testKind = 0 Then
                 cfDifference:
@@ -849,7 +849,7 @@ StepStage:
                     outcome.T.Cell12 = rowTotal - row
                     outcome.T.Cell22 = CDbl(colTotal - col)
                     outcome.T.MarginsSet = 0
-                    BrentSolver.InitTable(outcome.T)
+                    BrentSolver.FillMargins(outcome.T)
                     If testKind = 0 Then
                         ComputeDifferenceScore(outcome)
                     Else
