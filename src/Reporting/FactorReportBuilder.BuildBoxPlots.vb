@@ -160,7 +160,7 @@ Namespace Reporting
 			End If
 
 			If PlotHeight <> 0 Then
-				PreparePlotSection()
+				ProgressReporter.DoEvents()
 				ProgressReporter.DoEvents()
 				SecondVariable = FirstVariable
 				PlotRenderer.CreateProbPlot(RulerList(28), RulerList(29), SecondDimension, CountC, FirstLabels, RankIndices(1), FirstGroupData, FirstReportLine, OwnerPanel, 1, 0)

@@ -22,7 +22,7 @@ Partial Friend NotInheritable Class FactorReportBuilder
         Dim seed As Single = 0
         RandomSource.InitSeed(seed)
 
-        SetColumnLists()
+        InitRulers()
 
         ValueTools.LoadProcStrings(procNumber, ReportStrings)
 

@@ -2,13 +2,8 @@ Namespace Reporting
     Partial Friend NotInheritable Class FactorReportBuilder
 
         ''' <summary>The rulers the report's tables use (slots 1 to 12).</summary>
-        Private Sub SetColumnLists()
+        Private Sub InitRulers()
             ReportPrinter.SetStandardRulers(Rulers, 12)
-        End Sub
-
-        ''' <summary>The step before the probability plots, as the other two-sample builders take it.</summary>
-        Private Sub PreparePlotSection()
-            ProgressReporter.DoEvents()
         End Sub
 
         ''' <summary>

@@ -380,7 +380,7 @@ Partial NotInheritable Class XbarChartBuilder5
         End If
         ' The document is reset before the title and sections are written into it.
         ReportPrinter.ResetDocument(_heInfo)
-        PrepareReport()
+        InitRulers()
         SetReportTitle()
         _keyIndex = 1
         ComputeChartData()
@@ -507,7 +507,7 @@ Partial NotInheritable Class XbarChartBuilder5
 
         _flagFour = 1
         RefreshXbarValues()
-        BuildXbarPlot()
+        UpdateNotesAndPlot()
         BuildReportSections()
         ReportPrinter.ReserveSectionSlots(_dimensionTwo, _flagTwo, _sectionLists, _stringItems)
         ' The settings report is written only when both passes succeed.

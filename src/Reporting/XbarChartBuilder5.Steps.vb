@@ -7,13 +7,8 @@ Partial Friend NotInheritable Class XbarChartBuilder5
     End Function
 
     ''' <summary>The rulers the report's sections use (slots 1 to 8), set after the document is reset.</summary>
-    Private Sub PrepareReport()
+    Private Sub InitRulers()
         ReportPrinter.SetStandardRulers(_rulers, 8)
-    End Sub
-
-    ''' <summary>The chart of the second pass, drawn after its values are stored.</summary>
-    Private Sub BuildXbarPlot()
-        UpdateNotesAndPlot()
     End Sub
 
     ''' <summary>
