@@ -206,7 +206,7 @@ Namespace FENBEFEN
           ReportWriterRange.PictureSizeFlag = 1
         End If
         ReportWriterRange.FirstSectionTitle = 1
-        ReportPrinter.ResolveSettings(ParamStartIndex, _labels(30), 30, 30, 7, ParameterNames, RulerWidth, _labels, _rulers, SectionList, ReportWriterRange)
+        ReportPrinter.WritePictureSection(ParamStartIndex, _labels(30), 30, 30, 7, ParameterNames, RulerWidth, _labels, _rulers, SectionList, ReportWriterRange)
       End If
     End Sub
 
@@ -220,7 +220,7 @@ Namespace FENBEFEN
           ReportWriterRange.PictureSizeFlag = 1
         End If
         ReportWriterRange.FirstSectionTitle = 1
-        ReportPrinter.ResolveSettings(DiffOrderSpan, _labels(68), 68, 68, 7, ColumnLabels, RulerWidth, _labels, _rulers, SectionList, ReportWriterRange)
+        ReportPrinter.WritePictureSection(DiffOrderSpan, _labels(68), 68, 68, 7, ColumnLabels, RulerWidth, _labels, _rulers, SectionList, ReportWriterRange)
       End If
     End Sub
 

@@ -68,7 +68,7 @@ Partial Public NotInheritable Class DescTables11
         Else
             g = Reporting.StringTable.GetString(629425) & If((Not (d.Title = "")), (Reporting.StringTable.GetString(325985) & d.Title), "")
         End If
-        ' Counting starts from zero here so that ResolveSettings sees only the cells written for
+        ' Counting starts from zero here so that WritePictureSection sees only the cells written for
         ' this table.
         CellCounter = 0
         ' True selects paragraph records 86 and 87 for the box plot form in place of 84 and 85.
@@ -78,7 +78,7 @@ Partial Public NotInheritable Class DescTables11
             HeData.FirstSectionTitle = 1
             ' g was built before PrepareChartData, which may fill in a blank d.Title, so the
             ' composed title does not appear in g.
-            Reporting.ReportPrinter.ResolveSettings(CellCounter, g, HeData.Ptt.Line2b, 32, 33, 1, Captions, SectionTotal, Headers, Rulers, SectionLists, HeData)
+            Reporting.ReportPrinter.WritePictureSection(CellCounter, g, HeData.Ptt.Line2b, 32, 33, 1, Captions, SectionTotal, Headers, Rulers, SectionLists, HeData)
         End If
     End Sub
 
@@ -113,7 +113,7 @@ Partial Public NotInheritable Class DescTables11
             Else
                 HeData.PictureSizeFlag = 0
             End If
-            Reporting.ReportPrinter.ResolveSettings(CellCounter, k, HeData.Ptt.Line2b, 32, 33, 1, Captions, SectionTotal, Headers, Rulers, SectionLists, HeData)
+            Reporting.ReportPrinter.WritePictureSection(CellCounter, k, HeData.Ptt.Line2b, 32, 33, 1, Captions, SectionTotal, Headers, Rulers, SectionLists, HeData)
         End If
     End Sub
 

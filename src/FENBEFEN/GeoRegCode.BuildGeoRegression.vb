@@ -418,7 +418,7 @@ Partial Public NotInheritable Class GeoRegCode
         End If
 
 
-        ' ResolveSettings below runs only if this value is above zero after the plots.
+        ' WritePictureSection below runs only if this value is above zero after the plots.
         _lastFormId = 0
 
         If _termArray(37).ParagraphValues(0) <> 0 Then
@@ -466,7 +466,7 @@ Combine1:
 
         If _lastFormId > 0 Then
             Report.FirstSectionTitle = 1
-            Reporting.ReportPrinter.ResolveSettings(_lastFormId, _labels(13), 13, 13, 3, _groupNames, ColumnWidth, _labels, Rulers, Sections, Report)
+            Reporting.ReportPrinter.WritePictureSection(_lastFormId, _labels(13), 13, 13, 3, _groupNames, ColumnWidth, _labels, Rulers, Sections, Report)
         End If
 
         Reporting.ReportPrinter.ReserveSectionSlots(NumSections, ColumnWidth, Sections, _labels)

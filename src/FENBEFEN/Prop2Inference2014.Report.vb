@@ -132,7 +132,7 @@ Partial Public NotInheritable Class Prop2Inference2014
 
             _heModel.PictureSizeFlag = 0
             _heModel.FirstSectionTitle = 1
-            Call Reporting.ReportPrinter.ResolveSettings(_decimalPlaces, Reporting.StringTable.GetString(796367), _
+            Call Reporting.ReportPrinter.WritePictureSection(_decimalPlaces, Reporting.StringTable.GetString(796367), _
                   _crossTab.SectionAddLong, 10, 11, 4, _
                   _groupNames, _rulerIndex, _labels, _rulers, _sectionLists, _heModel)
         End If

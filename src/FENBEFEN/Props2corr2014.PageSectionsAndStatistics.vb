@@ -58,7 +58,7 @@ Partial Public NotInheritable Class Props2corr2014
 
             _document.PictureSizeFlag = 0
             _document.FirstSectionTitle = 1
-            Call ReportPrinter.ResolveSettings(_startIndex, StringTable.GetString(796367), _crossTab.SectionAddLong, 10, 11, 4, _codes, _rulerCount, _labels, _rulers, _sections, _document)
+            Call ReportPrinter.WritePictureSection(_startIndex, StringTable.GetString(796367), _crossTab.SectionAddLong, 10, 11, 4, _codes, _rulerCount, _labels, _rulers, _sections, _document)
         End If
 
     End Sub

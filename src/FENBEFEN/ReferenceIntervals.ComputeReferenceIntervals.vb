@@ -314,7 +314,7 @@ Partial Public NotInheritable Class ReferenceIntervals
         ' before the cells were stored.
         If _seedValue > 0 Then
             _report.FirstSectionTitle = 1
-            Call ReportPrinter.ResolveSettings(_seedValue, _footerText, 123, 122, 7, _gridLabels, _sectionCount, _titles, _rulers, _sectionLists, _report)
+            Call ReportPrinter.WritePictureSection(_seedValue, _footerText, 123, 122, 7, _gridLabels, _sectionCount, _titles, _rulers, _sectionLists, _report)
         End If
 
         Call ReportPrinter.ReserveSectionSlots(0, _sectionCount, _sectionLists, _titles)

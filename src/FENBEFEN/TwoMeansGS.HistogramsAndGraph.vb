@@ -190,7 +190,7 @@ Partial Public NotInheritable Class TwoMeansGS
             If ExtraPageCount > 0 Then
                 _report.PictureSizeFlag = 0
                 _report.FirstSectionTitle = 1
-                Reporting.ReportPrinter.ResolveSettings(ExtraPageCount, Reporting.StringTable.GetString(651719), (58), (58), 6, Notes, TitleRow, Captions, _rulers, _sectionLists, _report)
+                Reporting.ReportPrinter.WritePictureSection(ExtraPageCount, Reporting.StringTable.GetString(651719), (58), (58), 6, Notes, TitleRow, Captions, _rulers, _sectionLists, _report)
             End If
         End If
 

@@ -146,12 +146,12 @@ Partial Public NotInheritable Class TwoMeansGSa
 			
 			LoadPageDetails()
 			
-			' ResolveSettings runs only when at least one histogram was added, so an empty section
+			' WritePictureSection runs only when at least one histogram was added, so an empty section
 			' is never emitted.
 			If _sectionCount > 0 Then
 				_report.PictureSizeFlag = 0
 				_report.FirstSectionTitle = 1
-				Reporting.ReportPrinter.ResolveSettings(_sectionCount, Reporting.StringTable.GetString(651719), 58, 58, 6, _sectionBuffer, SectionIndex, _columnNames, _rulers, _sectionLists, _report)
+				Reporting.ReportPrinter.WritePictureSection(_sectionCount, Reporting.StringTable.GetString(651719), 58, 58, 6, _sectionBuffer, SectionIndex, _columnNames, _rulers, _sectionLists, _report)
 			End If
 		End If
 	End Sub

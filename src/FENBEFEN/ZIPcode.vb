@@ -273,7 +273,7 @@ Partial Public NotInheritable Class ZIPcode
 
         If ActiveParamCount > 0 Then
             _heading.FirstSectionTitle = 1
-            Call Reporting.ReportPrinter.ResolveSettings(ActiveParamCount, Labels(13), 13, 13, 3, _
+            Call Reporting.ReportPrinter.WritePictureSection(ActiveParamCount, Labels(13), 13, 13, 3, _
             Titles, _sectionTotal, Labels, _rulers, _sectionLists, _heading)
         End If
 

@@ -463,7 +463,7 @@ Partial Friend NotInheritable Class AnalysisReport
 			ProcessExceptSkippedIndex()
 		End If
 
-		' Attempts is zeroed here, so the check before ResolveSettings sees only what later steps
+		' Attempts is zeroed here, so the check before WritePictureSection sees only what later steps
 		' add.
 		Attempts = 0
 
@@ -528,7 +528,7 @@ Partial Friend NotInheritable Class AnalysisReport
 
 		If Attempts > 0 Then
 			HeTestKind.FirstSectionTitle = 1
-			ReportPrinter.ResolveSettings(Attempts,Rows(19),19,19,3,GroupNames,Segment,Rows,_rulers,Sections,HeTestKind)
+			ReportPrinter.WritePictureSection(Attempts,Rows(19),19,19,3,GroupNames,Segment,Rows,_rulers,Sections,HeTestKind)
 		End If
 
 		ReportPrinter.ReserveSectionSlots(Repetitions,Segment,Sections,Rows)

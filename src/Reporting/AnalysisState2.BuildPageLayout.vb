@@ -41,7 +41,7 @@ Namespace Reporting
                 _sheet.FirstSectionTitle = 1
                 ' Formula is a field and keeps this value after the method returns.
                 Formula = StringTable.GetString(1296741)
-                ReportPrinter.ResolveSettings(FirstIndex, Formula, 123, 122, 7, FirstSectionLabels, ClusterCount, RulerNames, _rulers, SectionLists, _sheet)
+                ReportPrinter.WritePictureSection(FirstIndex, Formula, 123, 122, 7, FirstSectionLabels, ClusterCount, RulerNames, _rulers, SectionLists, _sheet)
             End If
 
             If LastIndex > 0 Then
@@ -53,7 +53,7 @@ Namespace Reporting
                 Else
                     Formula = StringTable.GetString(352901)
                 End If
-                ReportPrinter.ResolveSettings(LastIndex, StringTable.GetString(1296794) & Formula, 101, 118, 9, Footers, ClusterCount, RulerNames, _rulers, SectionLists, _sheet)
+                ReportPrinter.WritePictureSection(LastIndex, StringTable.GetString(1296794) & Formula, 101, 118, 9, Footers, ClusterCount, RulerNames, _rulers, SectionLists, _sheet)
             End If
 
             If LineFlag <> 0 Then
@@ -81,7 +81,7 @@ Namespace Reporting
                 ' each call starts from the same values whatever the earlier steps left.
                 _sheet.PictureSizeFlag = 0
                 _sheet.FirstSectionTitle = 1
-                ReportPrinter.ResolveSettings(PictureSectionCount, StringTable.GetString(1296859), 4, 4, 9, PictureLabels, ClusterCount, RulerNames, _rulers, SectionLists, _sheet)
+                ReportPrinter.WritePictureSection(PictureSectionCount, StringTable.GetString(1296859), 4, 4, 9, PictureLabels, ClusterCount, RulerNames, _rulers, SectionLists, _sheet)
             End If
 
             ' The same Ratios test also gates the price report above. With Ratios selected, none
@@ -96,7 +96,7 @@ Namespace Reporting
                 If HeaderRows > 0 Then
                     _sheet.PictureSizeFlag = 0
                     _sheet.FirstSectionTitle = 1
-                    ReportPrinter.ResolveSettings(HeaderRows, StringTable.GetString(1296936), 4, 4, 9, Notes, ClusterCount, RulerNames, _rulers, SectionLists, _sheet)
+                    ReportPrinter.WritePictureSection(HeaderRows, StringTable.GetString(1296936), 4, 4, 9, Notes, ClusterCount, RulerNames, _rulers, SectionLists, _sheet)
                 End If
                 If MarginFlag <> 0 Then
                     BuildPrimaryReport()
@@ -104,7 +104,7 @@ Namespace Reporting
                 If FooterRows > 0 Then
                     _sheet.PictureSizeFlag = 0
                     _sheet.FirstSectionTitle = 1
-                    ReportPrinter.ResolveSettings(FooterRows, StringTable.GetString(1297005), 4, 4, 9, Aliases, ClusterCount, RulerNames, _rulers, SectionLists, _sheet)
+                    ReportPrinter.WritePictureSection(FooterRows, StringTable.GetString(1297005), 4, 4, 9, Aliases, ClusterCount, RulerNames, _rulers, SectionLists, _sheet)
                 End If
                 If AlignFlag <> 0 Then
                     BuildSecondaryReport()
@@ -112,7 +112,7 @@ Namespace Reporting
                 If FifthSectionCount > 0 Then
                     _sheet.PictureSizeFlag = 0
                     _sheet.FirstSectionTitle = 1
-                    ReportPrinter.ResolveSettings(FifthSectionCount, StringTable.GetString(1297072), 4, 4, 9, FifthSectionLabels, ClusterCount, RulerNames, _rulers, SectionLists, _sheet)
+                    ReportPrinter.WritePictureSection(FifthSectionCount, StringTable.GetString(1297072), 4, 4, 9, FifthSectionLabels, ClusterCount, RulerNames, _rulers, SectionLists, _sheet)
                 End If
                 If IndentFlag <> 0 Then
                     BuildReport()

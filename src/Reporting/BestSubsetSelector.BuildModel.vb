@@ -383,7 +383,7 @@ Partial Friend NotInheritable Class BestSubsetSelector
         If LayerItems(139).Values(0) = 1 Then DoLSiRvsDF()
         If Multiplier > 0 Then
             Report.FirstSectionTitle = 1
-            ReportPrinter.ResolveSettings(Multiplier, LineNames(19), 19, 19, 3, Headers, SectionCount2, LineNames, Rulers, Sections, Report)
+            ReportPrinter.WritePictureSection(Multiplier, LineNames(19), 19, 19, 3, Headers, SectionCount2, LineNames, Rulers, Sections, Report)
         End If
         ReportPrinter.ReserveSectionSlots(ColorIndex, SectionCount2, Sections, LineNames)
         ParentPanel.WriteProcSettingsReport(1, Report)

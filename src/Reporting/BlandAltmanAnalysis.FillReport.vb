@@ -23,7 +23,7 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
         'Coding for OutputPart=1
         If _analysis.NumPlots1 > 0 Then
             _heMode.PictureSizeFlag = 9 : _heMode.FirstSectionTitle = 1
-            Call ReportPrinter.ResolveSettings(_analysis.NumPlots1, StringTable.GetString(62899), 2, 79, 1, _analysis.WmfName1, _rulerCount, _legends, _rulers, _sections, _heMode)
+            Call ReportPrinter.WritePictureSection(_analysis.NumPlots1, StringTable.GetString(62899), 2, 79, 1, _analysis.WmfName1, _rulerCount, _legends, _rulers, _sections, _heMode)
         End If
         'Coding for Bias or either Quality or LAPD
         If (_marginTop Or _marginLeft) Then
@@ -263,7 +263,7 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
             'Coding for OutputPart=2
             If _analysis.NumPlots > 0 Then
                 _heMode.FirstSectionTitle = 1 : _heMode.PictureSizeFlag = 0
-                Call ReportPrinter.ResolveSettings(_analysis.NumPlots, StringTable.GetString(913996), 2, 79, 1, _analysis.WmfName, _rulerCount, _legends, _rulers, _sections, _heMode)
+                Call ReportPrinter.WritePictureSection(_analysis.NumPlots, StringTable.GetString(913996), 2, 79, 1, _analysis.WmfName, _rulerCount, _legends, _rulers, _sections, _heMode)
             End If 'Coding for OutputPart=2
 
         End Sub

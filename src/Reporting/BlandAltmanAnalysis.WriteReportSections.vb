@@ -22,10 +22,10 @@ Namespace Reporting
             '     Section - Reference Plots
             If _analysis.NumPlots1 > 0 Then
                 ' Plots are written only when there is at least one. PictureSizeFlag and
-                ' FirstSectionTitle go on _heMode before ResolveSettings, which receives _heMode.
+                ' FirstSectionTitle go on _heMode before WritePictureSection, which receives _heMode.
                 _heMode.PictureSizeFlag = 9
                 _heMode.FirstSectionTitle = 1
-                ReportPrinter.ResolveSettings(_analysis.NumPlots1, StringTable.GetString(62899), 2, 79, 1, _analysis.WmfName1, _rulerCount, _legends, _rulers, _sections, _heMode)
+                ReportPrinter.WritePictureSection(_analysis.NumPlots1, StringTable.GetString(62899), 2, 79, 1, _analysis.WmfName1, _rulerCount, _legends, _rulers, _sections, _heMode)
             End If
 
             ' Descriptive statistics table. It has one row per method plus one for the

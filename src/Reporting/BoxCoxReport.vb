@@ -115,7 +115,7 @@ Friend NotInheritable Class BoxCoxReport
                 subst.X = "Lambda"
                 subst.Y = "Log likelihood"
                 PlotWriter.DrawLinePlot(PlotWriter.ChartState.Standard, 1, lines, subst, 10, 11, plotCount, plotNames, cells, panel)
-                ReportPrinter.ResolveSettings(plotCount, "Box-Cox transformation", 1, 1, 3, plotNames, sectionCount, plotNames, rulers, sections, he)
+                ReportPrinter.WritePictureSection(plotCount, "Box-Cox transformation", 1, 1, 3, plotNames, sectionCount, plotNames, rulers, sections, he)
             End If
             ProcedureSteps.EndReport(panel, he)
         Catch

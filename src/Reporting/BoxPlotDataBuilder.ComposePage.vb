@@ -41,7 +41,7 @@ Partial Friend NotInheritable Class BoxPlotDataBuilder
             Case 429, 430
                 _document.FirstSectionTitle = 1
                 _document.PictureSizeFlag = 12
-                If Iterations > 0 Then ReportPrinter.ResolveSettings(Iterations, StringTable.GetString(659090), 138, 139, 3, RightLabels, SectionCount, GroupNames, _rulers, _sections, _document)
+                If Iterations > 0 Then ReportPrinter.WritePictureSection(Iterations, StringTable.GetString(659090), 138, 139, 3, RightLabels, SectionCount, GroupNames, _rulers, _sections, _document)
                 ' Reset straight after the plot block so later sections do not inherit picture
                 ' size 12.
                 _document.PictureSizeFlag = 0
@@ -60,10 +60,10 @@ Partial Friend NotInheritable Class BoxPlotDataBuilder
         If Parameters(125).ParagraphValues(0) <> 0 Then WriteTermSetTests()
 
         If FirstNoteCount > 0 Then
-            ' Every note block sets FirstSectionTitle before its ResolveSettings call, and new
+            ' Every note block sets FirstSectionTitle before its WritePictureSection call, and new
             ' blocks should do the same.
             _document.FirstSectionTitle = 1
-            ReportPrinter.ResolveSettings(FirstNoteCount, StringTable.GetString(622437), 138, 139, 3, BottomLabels, SectionCount, GroupNames, _rulers, _sections, _document)
+            ReportPrinter.WritePictureSection(FirstNoteCount, StringTable.GetString(622437), 138, 139, 3, BottomLabels, SectionCount, GroupNames, _rulers, _sections, _document)
         End If
 
         ' Detail output is nested under ShowReport, so ShowDetail has no effect when the report
@@ -75,7 +75,7 @@ Partial Friend NotInheritable Class BoxPlotDataBuilder
 
         If RightCount > 0 Then
             _document.FirstSectionTitle = 1
-            ReportPrinter.ResolveSettings(RightCount, StringTable.GetString(897844), 138, 139, 3, ExtraLabels, SectionCount, GroupNames, _rulers, _sections, _document)
+            ReportPrinter.WritePictureSection(RightCount, StringTable.GetString(897844), 138, 139, 3, ExtraLabels, SectionCount, GroupNames, _rulers, _sections, _document)
         End If
 
         ' The summary follows the same rule and is only written when option 220 is on.
@@ -88,11 +88,11 @@ Partial Friend NotInheritable Class BoxPlotDataBuilder
             _document.FirstSectionTitle = 1
             Select Case _reportKind
                 Case 430
-                    ReportPrinter.ResolveSettings(IntervalCount, StringTable.GetString(659212), 138, 139, 3, FormulaNames, SectionCount, GroupNames, _rulers, _sections, _document)
+                    ReportPrinter.WritePictureSection(IntervalCount, StringTable.GetString(659212), 138, 139, 3, FormulaNames, SectionCount, GroupNames, _rulers, _sections, _document)
                 Case Else
                     ' The heading text is split around OutputFileName, so an empty name just joins
                     ' the two strings.
-                    ReportPrinter.ResolveSettings(IntervalCount, StringTable.GetString(897899) & OutputFileName & StringTable.GetString(897938), 138, 139, 3, FormulaNames, SectionCount, GroupNames, _rulers, _sections, _document)
+                    ReportPrinter.WritePictureSection(IntervalCount, StringTable.GetString(897899) & OutputFileName & StringTable.GetString(897938), 138, 139, 3, FormulaNames, SectionCount, GroupNames, _rulers, _sections, _document)
             End Select
         End If
 
@@ -100,18 +100,18 @@ Partial Friend NotInheritable Class BoxPlotDataBuilder
             Case 427
                 If Iterations > 0 Then
                     _document.FirstSectionTitle = 1
-                    ReportPrinter.ResolveSettings(Iterations, StringTable.GetString(657087), 138, 139, 3, RightLabels, SectionCount, GroupNames, _rulers, _sections, _document)
+                    ReportPrinter.WritePictureSection(Iterations, StringTable.GetString(657087), 138, 139, 3, RightLabels, SectionCount, GroupNames, _rulers, _sections, _document)
                 End If
                 If Degrees > 0 Then
                     _document.FirstSectionTitle = 1
-                    ReportPrinter.ResolveSettings(Degrees, StringTable.GetString(657178), 138, 139, 3, LabelNames, SectionCount, GroupNames, _rulers, _sections, _document)
+                    ReportPrinter.WritePictureSection(Degrees, StringTable.GetString(657178), 138, 139, 3, LabelNames, SectionCount, GroupNames, _rulers, _sections, _document)
                 End If
             Case 428
                 ' BuildReport runs only for kind 428, and only when MaxCount is nonzero.
                 If MaxCount <> 0 Then BuildReport()
                 If Degrees > 0 Then
                     _document.FirstSectionTitle = 1
-                    ReportPrinter.ResolveSettings(Degrees, StringTable.GetString(38953), 138, 139, 3, LabelNames, SectionCount, GroupNames, _rulers, _sections, _document)
+                    ReportPrinter.WritePictureSection(Degrees, StringTable.GetString(38953), 138, 139, 3, LabelNames, SectionCount, GroupNames, _rulers, _sections, _document)
                 End If
         End Select
 
@@ -119,7 +119,7 @@ Partial Friend NotInheritable Class BoxPlotDataBuilder
 
         If NumberCases > 0 Then
             _document.FirstSectionTitle = 1
-            ReportPrinter.ResolveSettings(NumberCases, StringTable.GetString(651554), 138, 139, 3, TopLabels, SectionCount, GroupNames, _rulers, _sections, _document)
+            ReportPrinter.WritePictureSection(NumberCases, StringTable.GetString(651554), 138, 139, 3, TopLabels, SectionCount, GroupNames, _rulers, _sections, _document)
         End If
 
         ' The calls run in the order 3, 1, 2. Each selected option writes one GenerateReport

@@ -111,7 +111,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 				End If
 				HeightKind.FirstSectionTitle = 1
 				'60   Distribution Plot
-				Call ReportPrinter.ResolveSettings(Breaks(1), StringTable.GetString(842591) & Unit, 129, 130, 7, RowLabels, LimitCount, Headers, _rulers, Sections, HeightKind)
+				Call ReportPrinter.WritePictureSection(Breaks(1), StringTable.GetString(842591) & Unit, 129, 130, 7, RowLabels, LimitCount, Headers, _rulers, Sections, HeightKind)
 
 			End If
 		End If
@@ -170,7 +170,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 					If Breaks(2) >= Columns Then
 						QCSelections(1) = ColumnLabels(Columns)
 						HeightKind.FirstSectionTitle = 1
-						Call ReportPrinter.ResolveSettings(1, StringTable.GetString(844846) & Name, 131, 132, 7, QCSelections, LimitCount, Headers, _rulers, Sections, HeightKind)
+						Call ReportPrinter.WritePictureSection(1, StringTable.GetString(844846) & Name, 131, 132, 7, QCSelections, LimitCount, Headers, _rulers, Sections, HeightKind)
 					End If
 				End If
 			End If

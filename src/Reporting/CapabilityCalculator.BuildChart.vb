@@ -374,7 +374,7 @@ Namespace Reporting
 				Orientation.PictureSizeFlag = 1
 				Header = StringTable.GetString(911410) + CStr(QcParams.ChartRows.First) + StringTable.GetString(1743) + CStr(QcParams.ChartRows.Last)
 				Orientation.FirstSectionTitle = 1
-				ReportPrinter.ResolveSettings(ColumnIndices(1), Tokens(129) + Header, 129, 130, 7, Columns, Section, Tokens, Rulers, Sections, Orientation)
+				ReportPrinter.WritePictureSection(ColumnIndices(1), Tokens(129) + Header, 129, 130, 7, Columns, Section, Tokens, Rulers, Sections, Orientation)
 			End If
 
 			For Layer = 1 To Attempts
@@ -392,7 +392,7 @@ Namespace Reporting
 					If ColumnIndices(2) >= Layer Then
 						sectionTitles(1) = Rows(Layer)
 						Orientation.FirstSectionTitle = 1
-						ReportPrinter.ResolveSettings(1, Tokens(131) + Footer, 131, 132, 7, sectionTitles, Section, Tokens, Rulers, Sections, Orientation)
+						ReportPrinter.WritePictureSection(1, Tokens(131) + Footer, 131, 132, 7, sectionTitles, Section, Tokens, Rulers, Sections, Orientation)
 					End If
 				End If
 			Next

@@ -38,9 +38,9 @@ Partial Friend NotInheritable Class ChartBuilder2
             Else
                Material = Label
             End If
-            ' This is set again before every ResolveSettings call.
+            ' This is set again before every WritePictureSection call.
             HeKind.FirstSectionTitle = 1
-            Call ReportPrinter.ResolveSettings(Ranks(1), Descriptions(129) & Material, _
+            Call ReportPrinter.WritePictureSection(Ranks(1), Descriptions(129) & Material, _
                                                129, 130, 7, Aliases, Bays, Descriptions, _
                                                RulerItems, SectionList, HeKind)
          End If
@@ -96,7 +96,7 @@ Partial Friend NotInheritable Class ChartBuilder2
                If Ranks(2) >= SampleIndex Then
                   RSections(1) = Tags(SampleIndex)
                   HeKind.FirstSectionTitle = 1
-                  Call ReportPrinter.ResolveSettings(1, Descriptions(131) & Unit, _
+                  Call ReportPrinter.WritePictureSection(1, Descriptions(131) & Unit, _
                                                      131, 132, 7, RSections, Bays, Descriptions, _
                                                      RulerItems, SectionList, HeKind)
                End If

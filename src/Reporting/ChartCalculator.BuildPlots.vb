@@ -48,7 +48,7 @@ Partial Friend NotInheritable Class ChartCalculator
                     OutputPath = OutputFormat
                 End If
                 SectionElement.FirstSectionTitle = 1
-                Call ReportPrinter.ResolveSettings(SegmentRows(1), WarningMessages(129) & OutputPath, 129, 130, 7, ElementLabels, SectionListCount, WarningMessages, _rulers, SectionList, SectionElement)
+                Call ReportPrinter.WritePictureSection(SegmentRows(1), WarningMessages(129) & OutputPath, 129, 130, 7, ElementLabels, SectionListCount, WarningMessages, _rulers, SectionList, SectionElement)
             End If
         End If
 
@@ -109,7 +109,7 @@ Partial Friend NotInheritable Class ChartCalculator
                     If (SegmentRows(2) >= LayoutRows) Then
                         S(1) = NodeLabels(LayoutRows)
                         SectionElement.FirstSectionTitle = 1
-                        Call ReportPrinter.ResolveSettings(1, WarningMessages(131) & InputPath, 131, 132, 7, S, SectionListCount, WarningMessages, _rulers, SectionList, SectionElement)
+                        Call ReportPrinter.WritePictureSection(1, WarningMessages(131) & InputPath, 131, 132, 7, S, SectionListCount, WarningMessages, _rulers, SectionList, SectionElement)
                     End If
                 End If
                 If (LayoutSpacing <> 0) Then Call WriteExceptionRows()

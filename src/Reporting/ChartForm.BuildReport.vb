@@ -424,7 +424,7 @@ Namespace Reporting
             If _selectedIndex > 0 Then
                 _headerSettings.PictureSizeFlag = 1
                 _headerSettings.FirstSectionTitle = 1
-                ReportPrinter.ResolveSettings(_selectedIndex, StringTable.GetString(842708), 11, 11, 3, _columnNames, _axisIndex, _labels, _rulers, _sectionLists, _headerSettings)
+                ReportPrinter.WritePictureSection(_selectedIndex, StringTable.GetString(842708), 11, 11, 3, _columnNames, _axisIndex, _labels, _rulers, _sectionLists, _headerSettings)
                 If _format.ShowDefinitions <> 0 Then
                     ReportPrinter.WriteCells(StringTable.GetString(1249446), 0, _headerSettings)
                     ReportPrinter.WriteCells(StringTable.GetString(1249668), 0, _headerSettings)

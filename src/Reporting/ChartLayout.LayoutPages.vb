@@ -190,7 +190,7 @@ Partial Friend NotInheritable Class ChartLayout
                     Next j
                     HeSettings.FirstSectionTitle = 1
 
-                    ReportPrinter.ResolveSettings(Hits, _
+                    ReportPrinter.WritePictureSection(Hits, _
                         Names(77), 77, 76, 9, Tags, _
                         Limit, Names, _rulers, Sections, HeSettings)
                 End If

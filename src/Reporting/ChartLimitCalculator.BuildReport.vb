@@ -31,7 +31,7 @@ Namespace Reporting
                         _chartTitle = _baseTitle
                     End If
                     _heType.FirstSectionTitle = 1
-                    ReportPrinter.ResolveSettings(_enabledIndices(1), _labels(129) & _chartTitle, 129, 130, 7, _itemNames, _sectionCount, _labels, _rulers, _sections, _heType)
+                    ReportPrinter.WritePictureSection(_enabledIndices(1), _labels(129) & _chartTitle, 129, 130, 7, _itemNames, _sectionCount, _labels, _rulers, _sections, _heType)
                 End If
             End If
             ' Row is a field rather than a local, so after the loop it holds SubgroupCount + 1.
@@ -73,14 +73,14 @@ Namespace Reporting
                         NoteWriter.AppendText(_panel.RichTextBox_Notes, _labels(138))
                         _heType.PictureSizeFlag = 1
                         ' Index 0 stays unused. d(1) carries this subgroup's item label, which
-                        ' matches the count of 1 passed to ResolveSettings.
+                        ' matches the count of 1 passed to WritePictureSection.
                         d = New String(1) {}
                         ' Only subgroups 1 through _enabledIndices(2) get a picture section. Later
                         ' subgroups still get exception rows when _secondPassMarker is set.
                         If _enabledIndices(2) >= Row Then
                             d(1) = _itemLabels(Row)
                             _heType.FirstSectionTitle = 1
-                            ReportPrinter.ResolveSettings(1, _labels(131) & _rowLabel, 131, 132, 7, d, _sectionCount, _labels, _rulers, _sections, _heType)
+                            ReportPrinter.WritePictureSection(1, _labels(131) & _rowLabel, 131, 132, 7, d, _sectionCount, _labels, _rulers, _sections, _heType)
                         End If
                     End If
                     If _secondPassMarker <> 0 Then

@@ -50,7 +50,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
         ' Only a positive Shift writes this section, so zero and negative values both skip it.
         If Shift > 0 Then
             HeSeriesData.FirstSectionTitle = 1
-            ReportPrinter.ResolveSettings(Shift, _messages(86), 86, 87, 10, AxisNames, SecondaryOffset, _messages, Rulers, Sections, HeSeriesData)
+            ReportPrinter.WritePictureSection(Shift, _messages(86), 86, 87, 10, AxisNames, SecondaryOffset, _messages, Rulers, Sections, HeSeriesData)
         End If
     End Sub
     Private Sub PrintSummary()

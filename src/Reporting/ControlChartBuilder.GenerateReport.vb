@@ -38,7 +38,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                _outputFilePath = _unitSystem
             End If
             Document.FirstSectionTitle = 1
-            ReportPrinter.ResolveSettings(_labelPositions(1), Captions(129) & _outputFilePath, 129, 130, 7, _labelTexts, SectionCount, Captions, Rulers, Sections, Document)
+            ReportPrinter.WritePictureSection(_labelPositions(1), Captions(129) & _outputFilePath, 129, 130, 7, _labelTexts, SectionCount, Captions, Rulers, Sections, Document)
          End If
       End If
 
@@ -87,7 +87,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                NoteWriter.AppendText(_panel.RichTextBox_Notes, Captions(138))
                Document.PictureSizeFlag = 1
 
-               ' ResolveSettings is told there is one title, which sits at index 1; index 0 stays
+               ' WritePictureSection is told there is one title, which sits at index 1; index 0 stays
                ' unused.
                ReDim LabT(1)
 
@@ -96,7 +96,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                If (_labelPositions(2) >= CurrentSubgroup) Then
                   LabT(1) = _sectionNames(CurrentSubgroup)
                   Document.FirstSectionTitle = 1
-                  ReportPrinter.ResolveSettings(1, Captions(131) & Unit, 131, 132, 7, LabT, SectionCount, Captions, Rulers, Sections, Document)
+                  ReportPrinter.WritePictureSection(1, Captions(131) & Unit, 131, 132, 7, LabT, SectionCount, Captions, Rulers, Sections, Document)
                End If
             End If
             If (_shearStepCount <> 0) Then

@@ -47,7 +47,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 				End If
 
 				HeadingInfo.FirstSectionTitle = 1
-				Call ReportPrinter.ResolveSettings(Ordinals(1), Categories(129) & Suffix, 129, 130, 7, Headers, ZoneCount, Categories, _rulers, Sections, HeadingInfo)
+				Call ReportPrinter.WritePictureSection(Ordinals(1), Categories(129) & Suffix, 129, 130, 7, Headers, ZoneCount, Categories, _rulers, Sections, HeadingInfo)
 
 			End If
 		End If
@@ -99,7 +99,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 					If (Ordinals(2) >= Phase) Then
 						TempItem(1) = Footers(Phase)
 						HeadingInfo.FirstSectionTitle = 1
-						Call ReportPrinter.ResolveSettings(1, Categories(131) & Label, 131, 132, 7, TempItem, ZoneCount, Categories, _rulers, Sections, HeadingInfo)
+						Call ReportPrinter.WritePictureSection(1, Categories(131) & Label, 131, 132, 7, TempItem, ZoneCount, Categories, _rulers, Sections, HeadingInfo)
 
 					End If
 				End If

@@ -173,7 +173,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
 					_chartLabel = _blankText
 				End If
 				_heightData.FirstSectionTitle = 1
-				ReportPrinter.ResolveSettings(_chartNumbers(1), _captions(129) & _chartLabel, 129, 130, 7, _labelTexts, _rulerCount2, _captions, _rulers, _sectionLists, _heightData)
+				ReportPrinter.WritePictureSection(_chartNumbers(1), _captions(129) & _chartLabel, 129, 130, 7, _labelTexts, _rulerCount2, _captions, _rulers, _sectionLists, _heightData)
 			End If
 		End If   ' plot = 2 Xbar
 
@@ -234,7 +234,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
 					If _chartNumbers(2) >= _currentSubgroup Then
 						sectionLabels(1) = _secondaryLabels(_currentSubgroup)
 						_heightData.FirstSectionTitle = 1
-						ReportPrinter.ResolveSettings(1, _captions(131) & _groupLabel, 131, 132, 7, sectionLabels, _rulerCount2, _captions, _rulers, _sectionLists, _heightData)
+						ReportPrinter.WritePictureSection(1, _captions(131) & _groupLabel, 131, 132, 7, sectionLabels, _rulerCount2, _captions, _rulers, _sectionLists, _heightData)
 					End If
 				End If ' Rplot > 0 
 

@@ -506,7 +506,7 @@ ReadCurveOption:
 			If SelectedIndex > 0 Then
 				HeaderStyle.PictureSizeFlag = 1
 				HeaderStyle.FirstSectionTitle = 1
-				ReportPrinter.ResolveSettings(SelectedIndex, StringTable.GetString(842708), 11, 11, 3, ColumnNames, LastColumn, SeriesNames, Rulers, SectionLists, HeaderStyle)
+				ReportPrinter.WritePictureSection(SelectedIndex, StringTable.GetString(842708), 11, 11, 3, ColumnNames, LastColumn, SeriesNames, Rulers, SectionLists, HeaderStyle)
 				If DefaultPointStyle.ShowNotes <> 0 Then
 					ReportPrinter.WriteCells(StringTable.GetString(1249446), 0, HeaderStyle)
 					ReportPrinter.WriteCells(StringTable.GetString(1249668), 0, HeaderStyle)

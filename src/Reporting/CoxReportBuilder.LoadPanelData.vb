@@ -426,7 +426,7 @@ Namespace Reporting
                 BuildSummaryReport()
             End If
 
-            ' The count is reset here, before the row and plot writers below. ResolveSettings runs
+            ' The count is reset here, before the row and plot writers below. WritePictureSection runs
             ' only if the count is above zero after them.
             _resultCount = 0
             If _chartSeries(32).pDataValue(0) <> 0 Then
@@ -458,7 +458,7 @@ Namespace Reporting
 
             If _resultCount > 0 Then
                 _document.FirstSectionTitle = 1
-                ReportPrinter.ResolveSettings(_resultCount, _termNames(13), 13, 13, 3, _labelNames, _sectionCount, _termNames, _rulers, _sections, _document)
+                ReportPrinter.WritePictureSection(_resultCount, _termNames(13), 13, 13, 3, _labelNames, _sectionCount, _termNames, _rulers, _sections, _document)
             End If
 
             ReportPrinter.ReserveSectionSlots(_axisPrecision, _sectionCount, _sections, _termNames)

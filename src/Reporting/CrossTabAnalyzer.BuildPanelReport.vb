@@ -474,7 +474,7 @@ Partial Friend NotInheritable Class CrossTabAnalyzer
         If _colorIndex > 0 Then
             _heSettings.PictureSizeFlag = 1
             _heSettings.FirstSectionTitle = 1
-            ReportPrinter.ResolveSettings(_colorIndex, StringTable.GetString(842708), 11, 11, 3, _columnHeaders, _markerStyle, _labels, _rulers, _sectionLists, _heSettings)
+            ReportPrinter.WritePictureSection(_colorIndex, StringTable.GetString(842708), 11, 11, 3, _columnHeaders, _markerStyle, _labels, _rulers, _sectionLists, _heSettings)
             If _lineStyle.Option74 <> 0 Then
                 ReportPrinter.WriteCells(StringTable.GetString(1249446), 0, _heSettings)
                 ReportPrinter.WriteCells(StringTable.GetString(1249668), 0, _heSettings)

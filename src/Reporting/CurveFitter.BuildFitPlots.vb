@@ -561,7 +561,7 @@ Partial Friend NotInheritable Class CurveFitter
         ' Plot settings are resolved only when at least one plot was written.
         If FitSettings.FPT.NumPlots > 0 Then
             TableFormat.FirstSectionTitle = 1
-            Call ReportPrinter.ResolveSettings(FitSettings.FPT.NumPlots, SectionNames(17), 17, 18, 8, FitSettings.WmfName, SectionRowCount, SectionNames, RulerTypes, SectionList, TableFormat)
+            Call ReportPrinter.WritePictureSection(FitSettings.FPT.NumPlots, SectionNames(17), 17, 18, 8, FitSettings.WmfName, SectionRowCount, SectionNames, RulerTypes, SectionList, TableFormat)
         End If
         ProgressReporter.DoEvents()
 

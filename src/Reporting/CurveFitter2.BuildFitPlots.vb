@@ -470,7 +470,7 @@ Partial Friend NotInheritable Class CurveFitter2
 
         If FitType.FPT.NumPlots > 0 Then
             Report.FirstSectionTitle = 1
-            ReportPrinter.ResolveSettings(FitType.FPT.NumPlots, Messages(17), 17, 18, 8, FitType.WmfName, SectionTotal, Messages, Rulers, Sections, Report)
+            ReportPrinter.WritePictureSection(FitType.FPT.NumPlots, Messages(17), 17, 18, 8, FitType.WmfName, SectionTotal, Messages, Rulers, Sections, Report)
         End If
 
         ProgressReporter.DoEvents()

@@ -13,7 +13,7 @@ Namespace Reporting
                 OpenCombinedPlot()
                 Document.FirstSectionTitle = 1
                 Document.PictureSizeFlag = 1
-                ReportPrinter.ResolveSettings(Section1Row, StringTable.GetString(1001335), 4, 4, 1, Section1Headers, TextStyle, RowLabels, Rulers, SectionLists, Document)
+                ReportPrinter.WritePictureSection(Section1Row, StringTable.GetString(1001335), 4, 4, 1, Section1Headers, TextStyle, RowLabels, Rulers, SectionLists, Document)
             End If
         End Sub
 
@@ -38,14 +38,14 @@ Namespace Reporting
                     Document.PictureSizeFlag = 12
                     ' The grouping variable and level are added to the title only when more than
                     ' one grouping level exists. Sections 2 and 3 use the same rule.
-                    ReportPrinter.ResolveSettings(Section1Row, StringTable.GetString(714695) & If(Regression.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(Regression.GroupingLabels(GroupNum), False), ""), 4, 4, 1, Section1Headers, TextStyle, RowLabels, Rulers, SectionLists, Document)
+                    ReportPrinter.WritePictureSection(Section1Row, StringTable.GetString(714695) & If(Regression.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(Regression.GroupingLabels(GroupNum), False), ""), 4, 4, 1, Section1Headers, TextStyle, RowLabels, Rulers, SectionLists, Document)
                 Case 2
                     If Section2Flag <> 0 Then
                         BuildBlandAltmanPlot(GroupNum)
                     End If
                     Document.FirstSectionTitle = 1
                     Document.PictureSizeFlag = 0
-                    ReportPrinter.ResolveSettings(Section2Row, StringTable.GetString(714869) & If(Regression.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(Regression.GroupingLabels(GroupNum), False), ""), 4, 4, 1, Section2Headers, TextStyle, RowLabels, Rulers, SectionLists, Document)
+                    ReportPrinter.WritePictureSection(Section2Row, StringTable.GetString(714869) & If(Regression.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(Regression.GroupingLabels(GroupNum), False), ""), 4, 4, 1, Section2Headers, TextStyle, RowLabels, Rulers, SectionLists, Document)
                 Case 3
                     If Section3GroupFlag <> 0 Then
                         ' Both loops are 1-based. GroupEntries needs GroupLevelCount entries and
@@ -69,7 +69,7 @@ Namespace Reporting
                     End If
                     Document.FirstSectionTitle = 1
                     Document.PictureSizeFlag = 0
-                    ReportPrinter.ResolveSettings(Section3Row, StringTable.GetString(714924) & If(Regression.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(Regression.GroupingLabels(GroupNum), False), ""), 4, 4, 1, Section3Headers, TextStyle, RowLabels, Rulers, SectionLists, Document)
+                    ReportPrinter.WritePictureSection(Section3Row, StringTable.GetString(714924) & If(Regression.NumGroupingLevels > 1, StringTable.GetString(920663) & GroupVarText & StringTable.GetString(567839) & ValueFormatter.FormatLabel(Regression.GroupingLabels(GroupNum), False), ""), 4, 4, 1, Section3Headers, TextStyle, RowLabels, Rulers, SectionLists, Document)
             End Select
         End Sub
 

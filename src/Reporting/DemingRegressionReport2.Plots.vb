@@ -57,7 +57,7 @@ Partial Friend Class DemingRegressionReport2
 			_textDocument.FirstSectionTitle = 1
 			_textDocument.PictureSizeFlag = 1
 
-			ReportPrinter.ResolveSettings(_plotIndex, StringTable.GetString(1179794), 4, 4, 1, _groupNames, _sectionIndex, _messageTexts, _rulers, _sections, _textDocument)
+			ReportPrinter.WritePictureSection(_plotIndex, StringTable.GetString(1179794), 4, 4, 1, _groupNames, _sectionIndex, _messageTexts, _rulers, _sections, _textDocument)
 		End If
 	End Sub
 
@@ -145,7 +145,7 @@ Partial Friend Class DemingRegressionReport2
 
 				temp = StringTable.GetString(771638) & If(_regression.NumGroupingLevels > 1, StringTable.GetString(920663) & _groupColumnName & StringTable.GetString(567839) & ValueFormatter.FormatLabel(_regression.GroupingLabels(e), False), "")
 
-				ReportPrinter.ResolveSettings(_plotIndex, temp, 4, 4, 1, _groupNames, _sectionIndex, _messageTexts, _rulers, _sections, _textDocument)
+				ReportPrinter.WritePictureSection(_plotIndex, temp, 4, 4, 1, _groupNames, _sectionIndex, _messageTexts, _rulers, _sections, _textDocument)
 
 			Case 3 ' residual plot
 				If _spacingRow Then
@@ -157,7 +157,7 @@ Partial Friend Class DemingRegressionReport2
 
 				temp = StringTable.GetString(622494) & If(_regression.NumGroupingLevels > 1, StringTable.GetString(920663) & _groupColumnName & StringTable.GetString(567839) & ValueFormatter.FormatLabel(_regression.GroupingLabels(e), False), "")
 
-				ReportPrinter.ResolveSettings(_labelIndex, temp, 4, 4, 1, _columnLabels, _sectionIndex, _messageTexts, _rulers, _sections, _textDocument)
+				ReportPrinter.WritePictureSection(_labelIndex, temp, 4, 4, 1, _columnLabels, _sectionIndex, _messageTexts, _rulers, _sections, _textDocument)
 
 		End Select
 	End Sub

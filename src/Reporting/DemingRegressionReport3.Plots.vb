@@ -39,7 +39,7 @@ Partial Friend NotInheritable Class DemingRegressionReport3
         BuildPlotData()
         OutputDocument.FirstSectionTitle = 1
         OutputDocument.PictureSizeFlag = 1 '2 row full sheet
-        ReportPrinter.ResolveSettings(PlotRowIndex,
+        ReportPrinter.WritePictureSection(PlotRowIndex,
                                       "Summary of the Regression Analysis",
                                       4, 4, 1, ReportTitles,
                                       RulerCount,
@@ -102,7 +102,7 @@ Partial Friend NotInheritable Class DemingRegressionReport3
                 If SpareCounter8 Then BuildGroupDemingPlot(i1)
                 OutputDocument.FirstSectionTitle = 1
                 OutputDocument.PictureSizeFlag = 12
-                ReportPrinter.ResolveSettings(PlotRowIndex, "Summary of the Regression Analysis" &
+                ReportPrinter.WritePictureSection(PlotRowIndex, "Summary of the Regression Analysis" &
                                         If(Analysis.NumGroupingLevels > 1, " of " & GroupVarName & " = " & ValueFormatter.FormatText(Analysis.GroupingLabels(i1), False), ""), 4, 4, 1, ReportTitles, RulerCount, OutputLabels, Rulers, Sections, OutputDocument)
 
             Case 3 'Residual vs predicted values plot for one group
@@ -113,7 +113,7 @@ Partial Friend NotInheritable Class DemingRegressionReport3
                 OutputDocument.PictureSizeFlag = 0
                 ' This uses PlotGroupIndex and ColumnHeaders, the same pair passed to WritePlot,
                 ' while case 1 uses PlotRowIndex and ReportTitles as EditPlot does.
-                ReportPrinter.ResolveSettings(PlotGroupIndex, "Residuals of " & PlotLabels.YName & If(Analysis.NumGroupingLevels > 1, " of " & GroupVarName & " = " & ValueFormatter.FormatText(Analysis.GroupingLabels(i1), False), ""), 4, 4, 1, ColumnHeaders, RulerCount, OutputLabels, Rulers, Sections, OutputDocument)
+                ReportPrinter.WritePictureSection(PlotGroupIndex, "Residuals of " & PlotLabels.YName & If(Analysis.NumGroupingLevels > 1, " of " & GroupVarName & " = " & ValueFormatter.FormatText(Analysis.GroupingLabels(i1), False), ""), 4, 4, 1, ColumnHeaders, RulerCount, OutputLabels, Rulers, Sections, OutputDocument)
         End Select
     End Sub
     Private Sub BuildGroupDemingPlot(i0 As Integer) 'Creates Plot of the data and the regression line for one group

@@ -106,7 +106,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
     Private Sub WritePlots()
         If _plotCount <= 0 Then Exit Sub
         _heWriter.FirstSectionTitle = 1
-        ReportPrinter.ResolveSettings(_plotCount, _messages(15), 4, 4, 1, _plotNames, _sectionIndex, _messages, _rulers, _sectionList, _heWriter)
+        ReportPrinter.WritePictureSection(_plotCount, _messages(15), 4, 4, 1, _plotNames, _sectionIndex, _messages, _rulers, _sectionList, _heWriter)
         _plotCount = 0
         ReDim _plotNames(0)
     End Sub

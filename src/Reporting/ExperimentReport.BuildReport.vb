@@ -189,7 +189,7 @@ Namespace Reporting
             SortSeries()
             If ColumnCount > 0 Then
                Writer.FirstSectionTitle = 1
-               ReportPrinter.ResolveSettings(ColumnCount, StringTable.GetString(819290), 1, 1, 1, FactorNames, [Option], Titles, Rulers, Sections, Writer)
+               ReportPrinter.WritePictureSection(ColumnCount, StringTable.GetString(819290), 1, 1, 1, FactorNames, [Option], Titles, Rulers, Sections, Writer)
             End If
          End If
          Bound = CInt(Items(130).ParagraphValues(0))
@@ -206,7 +206,7 @@ Namespace Reporting
             Next
             If ColumnCount > 0 Then
                Writer.FirstSectionTitle = 1
-               ReportPrinter.ResolveSettings(ColumnCount, StringTable.GetString(819801), 1, 1, 1, FactorNames, [Option], Titles, Rulers, Sections, Writer)
+               ReportPrinter.WritePictureSection(ColumnCount, StringTable.GetString(819801), 1, 1, 1, FactorNames, [Option], Titles, Rulers, Sections, Writer)
             End If
          End If
          If LevelIndex > 0 Then

@@ -67,7 +67,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
             ' Plot settings are resolved only if at least one plot was produced.
             If PlotSequence > 0 Then
                 Document.FirstSectionTitle = 1
-                ReportPrinter.ResolveSettings(PlotSequence, Messages(6), 6, 8, 5, Captions, PageIndex, Messages, Rulers, SectionList, Document)
+                ReportPrinter.WritePictureSection(PlotSequence, Messages(6), 6, 8, 5, Captions, PageIndex, Messages, Rulers, SectionList, Document)
             End If
         End If
 

@@ -145,7 +145,7 @@ Namespace Reporting
                 If CountB > 0 Then
                     HeType.PictureSizeFlag = 0
                     HeType.FirstSectionTitle = 1
-                    Call ReportPrinter.ResolveSettings(CountB, StringTable.GetString(651719), 58, 58, 6, SecondLabels, _
+                    Call ReportPrinter.WritePictureSection(CountB, StringTable.GetString(651719), 58, 58, 6, SecondLabels, _
                         RulerCount, ReportStrings, Rulers, Sections, HeType)
                 End If
             End If

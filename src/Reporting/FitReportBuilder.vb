@@ -112,7 +112,7 @@ Namespace Reporting
                 _fit.FPT.Labels.X = _fit.FPT.LabX
                 _fit.FPT.Labels.G = _fit.GVarName
                 sections.ShowCurvePlot(_fit, _groups, "", panel)
-                ReportPrinter.ResolveSettings(_fit.FPT.NumPlots, "Plots", 17, 18, 1, _fit.WmfName, _fit.SectionCount, _labels, _rulers, _fit.SectionList, _header)
+                ReportPrinter.WritePictureSection(_fit.FPT.NumPlots, "Plots", 17, 18, 1, _fit.WmfName, _fit.SectionCount, _labels, _rulers, _fit.SectionList, _header)
             End If
             ReportPrinter.WriteSectionBreaks(_header)
             ProcedureSteps.EndReport(panel, _header)

@@ -507,7 +507,7 @@ Partial Friend NotInheritable Class FitReportWriter2
             Dim rulers(1) As ReportTypes.RulerType
             ReportPrinter.SetRulerSixTabStops(rulers(1), 7, 0.5, 2, 3, 4.1, 4.9, 5.75, 6.6, 0, 0, 0, 3, 0, 0, 0)
 
-            ReportPrinter.ResolveSettings(plotCount, StringTable.GetString(812138), 17, 18, 1, plotFiles, fits(best).SectionCount, Names, rulers, fits(best).SectionList, _report)
+            ReportPrinter.WritePictureSection(plotCount, StringTable.GetString(812138), 17, 18, 1, plotFiles, fits(best).SectionCount, Names, rulers, fits(best).SectionList, _report)
         End If
 
         ReportPrinter.ReserveSectionSlots(initFits(best).StoreFlag, initFits(best).SectionCount, initFits(best).SectionList, Names)

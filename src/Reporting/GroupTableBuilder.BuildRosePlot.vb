@@ -59,8 +59,8 @@ Partial Friend NotInheritable Class GroupTableBuilder
         If Checked(24) Then ShowRosePlot()
         If Checked(26) Then BuildRoseGroups()
         If Margin + Spacing > 0 Then
-            ReportPrinter.ResolveSettings(Margin, "Rose plot", 1, 1, 1, VariableNames, ItemCount, VariableNames, _rulers, SectionList, _sheet)
-            ReportPrinter.ResolveSettings(Spacing, "Rose plots of the groups", 1, 1, 1, Labels, ItemCount, Labels, _rulers, SectionList, _sheet)
+            ReportPrinter.WritePictureSection(Margin, "Rose plot", 1, 1, 1, VariableNames, ItemCount, VariableNames, _rulers, SectionList, _sheet)
+            ReportPrinter.WritePictureSection(Spacing, "Rose plots of the groups", 1, 1, 1, Labels, ItemCount, Labels, _rulers, SectionList, _sheet)
             ReportPrinter.WriteSectionBreaks(_sheet)
         End If
         ProcedureSteps.EndReport(Me.Panel, _sheet)

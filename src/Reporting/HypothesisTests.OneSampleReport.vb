@@ -73,7 +73,7 @@ Partial Module HypothesisTests
         ReportPrinter.WriteBlankLine(he)
 
         If plotCount > 0 Then
-            ReportPrinter.ResolveSettings(plotCount, title, 1, 1, 1, plotNames, sectionCount, labels, rulers, sections, he)
+            ReportPrinter.WritePictureSection(plotCount, title, 1, 1, 1, plotNames, sectionCount, labels, rulers, sections, he)
         End If
         ReportPrinter.WriteSectionBreaks(he)
     End Sub

@@ -66,7 +66,7 @@ Friend NotInheritable Class InflatedPoissonReport
             PlotWriter.DrawLinePlot(PlotWriter.ChartState.Single, count, curve, subst, 7, 8, plotCount, plotNames, cells, panel)
             Dim sections(1) As ReportTypes.SectionListType
             Dim sectionCount As Integer
-            ReportPrinter.ResolveSettings(plotCount, "Operating characteristic", 1, 1, 3, plotNames, sectionCount, plotNames, rulers, sections, he)
+            ReportPrinter.WritePictureSection(plotCount, "Operating characteristic", 1, 1, 3, plotNames, sectionCount, plotNames, rulers, sections, he)
         End If
         panel.WriteProcSettingsReport(1, he)
         ReportPrinter.RefreshPageDisplay(True)

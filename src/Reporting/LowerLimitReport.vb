@@ -131,7 +131,7 @@ Friend NotInheritable Class LowerLimitReport
             sp.NumRows = points.Count
             Dim plotData() As ScatterPlots.PlotArrayType = (New ScatterPlots.PlotArrayType() {Nothing}).Concat(points).ToArray()
             PlotWriter2.WritePlot(sp, plotData, plotCount, plotNames, cells(18).Values(0), panel)
-            ReportPrinter.ResolveSettings(plotCount, "Area under the curve", 1, 1, 3, plotNames, sectionCount, plotNames, rulers, sections, he)
+            ReportPrinter.WritePictureSection(plotCount, "Area under the curve", 1, 1, 3, plotNames, sectionCount, plotNames, rulers, sections, he)
         End If
         panel.WriteProcSettingsReport(1, he)
         ReportPrinter.RefreshPageDisplay(True)

@@ -441,7 +441,7 @@ Partial Friend NotInheritable Class ModelFitter2
         If FitParameters.FPT.NumPlots > 0 Then
             'Write the graphs to the textcontrol
             ReportWriter.FirstSectionTitle = 1
-            Call ReportPrinter.ResolveSettings(FitParameters.FPT.NumPlots, Messages(17), 17, 18, 8, FitParameters.WmfName, SectionCount, Messages, RulerTypes, Sections, ReportWriter) 'Plots
+            Call ReportPrinter.WritePictureSection(FitParameters.FPT.NumPlots, Messages(17), 17, 18, 8, FitParameters.WmfName, SectionCount, Messages, RulerTypes, Sections, ReportWriter) 'Plots
         End If
         Call ProgressReporter.DoEvents()
         Call ReportPrinter.ReserveSectionSlots(ColumnCountA, SectionCount, Sections, Messages) 'Close_Macro()

@@ -285,7 +285,7 @@ Namespace Reporting
             ' The plot settings section is added only when plot rows were produced.
             If PlotRowIndex > 0 Then
                 ReportSection.FirstSectionTitle = 1
-                ReportPrinter.ResolveSettings(PlotRowIndex, ReportPhrases(17), 17, 18, 8, ColumnNames, ReportRowCount, ReportPhrases, RulerList, SectionList, ReportSection)
+                ReportPrinter.WritePictureSection(PlotRowIndex, ReportPhrases(17), 17, 18, 8, ColumnNames, ReportRowCount, ReportPhrases, RulerList, SectionList, ReportSection)
             End If
             ReportPrinter.ReserveSectionSlots(SpareCounter15, ReportRowCount, SectionList, ReportPhrases)
             OutputPanel.WriteProcSettingsReport(1, ReportSection)

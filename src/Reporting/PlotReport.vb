@@ -68,7 +68,7 @@ Friend NotInheritable Class PlotReport
                 subst.Y = CStr(plot(3))
                 PlotWriter.DrawLinePlot(PlotWriter.ChartState.Standard, 1, lines, subst, CInt(plot(1)), CInt(plot(1)) + 1, plotCount, plotNames, cells, panel)
             Next
-            If plotCount > 0 Then ReportPrinter.ResolveSettings(plotCount, "All possible regressions", 1, 1, 3, plotNames, sectionCount, plotNames, rulers, sections, he)
+            If plotCount > 0 Then ReportPrinter.WritePictureSection(plotCount, "All possible regressions", 1, 1, 3, plotNames, sectionCount, plotNames, rulers, sections, he)
             ProcedureSteps.EndReport(panel, he)
         Catch
             Cursor.Current = Cursors.Default

@@ -217,11 +217,11 @@ End If
                         
 'make title ruler
 _headerFormat.TitleRuler = _rulerSpecs(1)
-' The tab stops must be applied to the header before ResolveSettings lays out the sections.
+' The tab stops must be applied to the header before WritePictureSection lays out the sections.
 Call ReportPrinter.ApplyTabStops(_rulerSpecs(1), _headerFormat)
 _headerFormat.FirstSectionTitle = 1
 _headerFormat.PictureSizeFlag = 1
-Call ReportPrinter.ResolveSettings(_metaFileIndex, _
+Call ReportPrinter.WritePictureSection(_metaFileIndex, _
   _sectionNames(2), 2, 2, 1, _metaFileNames, _
   _layoutFlag, _sectionNames, _
   _rulerSpecs, _sectionLists, _headerFormat)

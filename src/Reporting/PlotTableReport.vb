@@ -75,7 +75,7 @@ Friend NotInheritable Class PlotTableReport
 
     ''' <summary>The picture section of the plots 1 to count written into the files named in fileNames.</summary>
     Sub WritePictures(ByVal title As String, ByVal count As Integer, ByVal fileNames() As String)
-        If count > 0 Then ReportPrinter.ResolveSettings(count, title, 1, 1, 1, fileNames, _sectionCount, fileNames, _rulers, _sections, _document)
+        If count > 0 Then ReportPrinter.WritePictureSection(count, title, 1, 1, 1, fileNames, _sectionCount, fileNames, _rulers, _sections, _document)
         ReportPrinter.WriteSectionBreaks(_document)
     End Sub
 

@@ -357,7 +357,7 @@ Partial Friend NotInheritable Class RegressionEngine
 		ProgressReporter.DoEvents()
 		If PlotParms.NumPlots > 0 Then
 			Report.FirstSectionTitle = 1
-			ReportPrinter.ResolveSettings(PlotParms.NumPlots, Messages(17), 17, 18, 8, Headers, SectionCount, Messages, Rulers, Sections, Report)
+			ReportPrinter.WritePictureSection(PlotParms.NumPlots, Messages(17), 17, 18, 8, Headers, SectionCount, Messages, Rulers, Sections, Report)
 		End If
 
 		ProgressReporter.DoEvents()

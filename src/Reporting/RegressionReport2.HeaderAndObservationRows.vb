@@ -52,7 +52,7 @@ Namespace Reporting
             ' The section listing is resolved only when at least one section was counted.
             If _sectionCount > 0 Then
                 _printTarget.FirstSectionTitle = 1
-                ReportPrinter.ResolveSettings(_sectionCount, _messageTexts(138), 138, 139, 21, _headerTexts, _sectionNumber, _messageTexts, _rulers, _sectionList, _printTarget)
+                ReportPrinter.WritePictureSection(_sectionCount, _messageTexts(138), 138, 139, 21, _headerTexts, _sectionNumber, _messageTexts, _rulers, _sectionList, _printTarget)
             End If
 
         End Sub

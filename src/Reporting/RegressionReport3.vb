@@ -298,7 +298,7 @@ Partial Friend NotInheritable Class RegressionReport3
 		If _detailRows > 0 Then
 			ReportPrinter.WriteBlankLine(_textFormat)
 			_textFormat.FirstSectionTitle = 1
-			ReportPrinter.ResolveSettings(_detailRows, _messages(30), 30, 31, 9, _predictorNames, _columnCount, _messages, _rulers, _sectionTypes, _textFormat)
+			ReportPrinter.WritePictureSection(_detailRows, _messages(30), 30, 31, 9, _predictorNames, _columnCount, _messages, _rulers, _sectionTypes, _textFormat)
 		End If
 		ProgressReporter.DoEvents()
 

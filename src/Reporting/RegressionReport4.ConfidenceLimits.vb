@@ -124,7 +124,7 @@ Partial Friend NotInheritable Class RegressionReport4
         If (TableRows > 0) Then
             _document.PictureSizeFlag = _regression.PictureSizeFlag
             _document.FirstSectionTitle = 1
-            ReportPrinter.ResolveSettings(TableRows, StringTable.GetString(858604), 58, 58, 21, SeriesNames, _sectionCount, CategoryLabels, _rulers, _sectionLists, _document)
+            ReportPrinter.WritePictureSection(TableRows, StringTable.GetString(858604), 58, 58, 21, SeriesNames, _sectionCount, CategoryLabels, _rulers, _sectionLists, _document)
         End If
     End Sub
 

@@ -34,7 +34,7 @@ Namespace Reporting
             If DegreesOfFreedom > 0 Then
                 _document.PictureSizeFlag = _regression.PictureSizeXY
                 _document.FirstSectionTitle = 1
-                ReportPrinter.ResolveSettings(DegreesOfFreedom, StringTable.GetString(1088015), 4, 4, 21, AxisLabels, _sectionCount, CategoryLabels, _rulers, _sectionLists, _document)
+                ReportPrinter.WritePictureSection(DegreesOfFreedom, StringTable.GetString(1088015), 4, 4, 21, AxisLabels, _sectionCount, CategoryLabels, _rulers, _sectionLists, _document)
             End If
 
             ' The randomization test runs every time, whatever sections are selected.
@@ -103,7 +103,7 @@ Namespace Reporting
                 NoteWriter.AppendText(OwnerPanel.RichTextBox_Notes, StringTable.GetString(953286))
                 _document.PictureSizeFlag = _regression.PictureSizeFlag
                 _document.FirstSectionTitle = 1
-                ReportPrinter.ResolveSettings(TableColumns, StringTable.GetString(852690), 4, 4, 21, GroupLabels, _sectionCount, CategoryLabels, _rulers, _sectionLists, _document)
+                ReportPrinter.WritePictureSection(TableColumns, StringTable.GetString(852690), 4, 4, 21, GroupLabels, _sectionCount, CategoryLabels, _rulers, _sectionLists, _document)
             End If
             NoteWriter.AppendText(OwnerPanel.RichTextBox_Notes, StringTable.GetString(953309))
 

@@ -267,7 +267,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
             ComputeRegression()
             ProgressReporter.DoEvents()
             NoteWriter.AppendText(MainPanel.RichTextBox_Notes, Messages(140))
-            ' Both counters restart for each response. The closing ResolveSettings calls run only
+            ' Both counters restart for each response. The closing WritePictureSection calls run only
             ' when they are above zero.
             FormatDecimals = 0
             DecimalsSetting = 0
@@ -340,7 +340,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
                     ' The picture size flag applies only to this call and is reset right after it.
                     ReportHeader.PictureSizeFlag = 8
                     ReportHeader.FirstSectionTitle = 1
-                    ReportPrinter.ResolveSettings(DecimalsSetting, Messages(137), 137, 139, 3, FormatCodes, TableNumber, Messages, RulerList, SectionList, ReportHeader)
+                    ReportPrinter.WritePictureSection(DecimalsSetting, Messages(137), 137, 139, 3, FormatCodes, TableNumber, Messages, RulerList, SectionList, ReportHeader)
                     ReportHeader.PictureSizeFlag = 0
                 End If
                 If SortOrder <> 0 Then
@@ -367,7 +367,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
                 End If
                 If FormatDecimals > 0 Then
                     ReportHeader.FirstSectionTitle = 1
-                    ReportPrinter.ResolveSettings(FormatDecimals, Messages(138), 138, 139, 3, ColumnFormats, TableNumber, Messages, RulerList, SectionList, ReportHeader)
+                    ReportPrinter.WritePictureSection(FormatDecimals, Messages(138), 138, 139, 3, ColumnFormats, TableNumber, Messages, RulerList, SectionList, ReportHeader)
                 End If
                 ' A page break is forced between responses, but not after the last one.
                 If OutputDecimals < WarningFlag Then

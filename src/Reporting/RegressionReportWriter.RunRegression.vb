@@ -436,7 +436,7 @@ Partial Friend NotInheritable Class RegressionReportWriter
             End If
 
 
-            ' _cycleCount counts plot sections. ResolveSettings runs only when it is above zero.
+            ' _cycleCount counts plot sections. WritePictureSection runs only when it is above zero.
             _cycleCount = 0
 
             If _coefficientRows(37).Values(0) <> 0 Then
@@ -480,7 +480,7 @@ Partial Friend NotInheritable Class RegressionReportWriter
             End If
             If _cycleCount > 0 Then
                 Document.FirstSectionTitle = 1
-                ReportPrinter.ResolveSettings(_cycleCount, _labels(13), 13, 13, 3, _groupNames, SectionIndex, _labels, _rulers, Sections, Document)
+                ReportPrinter.WritePictureSection(_cycleCount, _labels(13), 13, 13, 3, _groupNames, SectionIndex, _labels, _rulers, Sections, Document)
             End If
             'Create All Section Titles
             ReportPrinter.ReserveSectionSlots(NumSections, SectionIndex, Sections, _labels)

@@ -156,7 +156,7 @@ Friend NotInheritable Class ReportBuilder
             If CInt(cells(together(p)).Values(0)) <> 0 Then PlotWriter.DrawLinePlot(PlotWriter.ChartState.CumulativeIncidence, rows.Count, all, subst, plotCell, plotCell + 1, plotCount, plotNames, cells, panel)
             If CInt(cells(alone(p)).Values(0)) <> 0 And numGroups > 1 Then PlotWriter.DrawLinePlot(PlotWriter.ChartState.CumulativeIncidence, rows.Count, apart, subst, plotCell, plotCell + 1, plotCount, plotNames, cells, panel)
         Next
-        ReportPrinter.ResolveSettings(plotCount, "Cumulative incidence", 1, 1, 3, plotNames, sectionCount, plotNames, _rulers, sections, _he)
+        ReportPrinter.WritePictureSection(plotCount, "Cumulative incidence", 1, 1, 3, plotNames, sectionCount, plotNames, _rulers, sections, _he)
         panel.WriteProcSettingsReport(1, _he)
         ReportPrinter.RefreshPageDisplay(True)
     End Sub

@@ -104,7 +104,7 @@ Partial Friend NotInheritable Class ReportBuilder11
         If _pictureCount > 0 Then
             _header.PictureSizeFlag = _regressionResult.PictureSizeFlag
             _header.FirstSectionTitle = 1
-            Call ReportPrinter.ResolveSettings(_pictureCount, StringTable.GetString(651719), 212, 212, 3, _
+            Call ReportPrinter.WritePictureSection(_pictureCount, StringTable.GetString(651719), 212, 212, 3, _
                 _footnotes, _sectionIndex, _labels2, _
                 _rulers, _sections, _header)
         End If

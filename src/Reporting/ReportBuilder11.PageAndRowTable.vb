@@ -118,7 +118,7 @@ Partial Friend NotInheritable Class ReportBuilder11
         ' Settings are resolved only when _firstSection is positive.
         If _firstSection > 0 Then
             _header.FirstSectionTitle = 1
-            ReportPrinter.ResolveSettings(_firstSection, StringTable.GetString(796367), 138,
+            ReportPrinter.WritePictureSection(_firstSection, StringTable.GetString(796367), 138,
                         139, 3, _outputNames, _sectionIndex, _labels2, _rulers,
                         _sections, _header)
         End If

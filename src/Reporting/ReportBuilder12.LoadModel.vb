@@ -380,7 +380,7 @@ Namespace Reporting
                 _dataSet.ModelType = 10
                 ProcessSkippingExcluded()
             End If
-            ' Reset here so the check before ResolveSettings reflects only the plot steps that
+            ' Reset here so the check before WritePictureSection reflects only the plot steps that
             ' follow.
             _bootstrapCount = 0
 
@@ -438,7 +438,7 @@ Namespace Reporting
 
             If (_bootstrapCount > 0) Then
                 _report.FirstSectionTitle = 1
-                ReportPrinter.ResolveSettings(_bootstrapCount, _noteLines(19), 19, 19, 3, _plotLabels, _sectionCount, _noteLines, _rulers, _sectionList, _report)
+                ReportPrinter.WritePictureSection(_bootstrapCount, _noteLines(19), 19, 19, 3, _plotLabels, _sectionCount, _noteLines, _rulers, _sectionList, _report)
             End If
             ReportPrinter.ReserveSectionSlots(_bitMask, _sectionCount, _sectionList, _noteLines)
             _panelForm.WriteProcSettingsReport(1, _report)

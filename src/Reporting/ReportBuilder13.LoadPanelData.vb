@@ -422,7 +422,7 @@ Partial Friend NotInheritable Class ReportBuilder13
         ' When TickCount is still zero after the plots, no section settings are resolved.
         If TickCount > 0 Then
             _sheet.FirstSectionTitle = 1
-            Call ReportPrinter.ResolveSettings(TickCount, LabelList(13), 13, 13, 3, ColumnLabels, _sectionCount, LabelList, _rulers, Sections, _sheet)
+            Call ReportPrinter.WritePictureSection(TickCount, LabelList(13), 13, 13, 3, ColumnLabels, _sectionCount, LabelList, _rulers, Sections, _sheet)
         End If
         ReportPrinter.ReserveSectionSlots(StepSize, _sectionCount, Sections, LabelList)
         MainPanel.WriteProcSettingsReport(1, _sheet)

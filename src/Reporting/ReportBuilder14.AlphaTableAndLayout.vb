@@ -112,7 +112,7 @@ Partial Friend NotInheritable Class ReportBuilder14
         If PictureCount > 0 Then
             _document.PictureSizeFlag = _model.PictureSizeFlag
             _document.FirstSectionTitle = 1
-            ReportPrinter.ResolveSettings(PictureCount, StringTable.GetString(651719), 212, 212, 3, Footnotes, _sectionIndex, SectionTitles, _rulers, _sectionLists, _document)
+            ReportPrinter.WritePictureSection(PictureCount, StringTable.GetString(651719), 212, 212, 3, Footnotes, _sectionIndex, SectionTitles, _rulers, _sectionLists, _document)
         End If
     End Sub
 #End Region

@@ -135,7 +135,7 @@ Partial Friend NotInheritable Class ReportBuilder14
         ' Kept output columns are resolved only when _columnSpan is positive.
         If _columnSpan > 0 Then
             _document.FirstSectionTitle = 1
-            ReportPrinter.ResolveSettings(_columnSpan, StringTable.GetString(796367), 138, 139, 3, _
+            ReportPrinter.WritePictureSection(_columnSpan, StringTable.GetString(796367), 138, 139, 3, _
                   _groupLabels, _sectionIndex, SectionTitles, _rulers, _sectionLists, _document)
         End If
 

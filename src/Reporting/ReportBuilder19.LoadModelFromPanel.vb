@@ -583,7 +583,7 @@ Partial Friend NotInheritable Class ReportBuilder19
 
         If _nodeLimit > 0 Then
            _headerType.FirstSectionTitle = 1
-           ReportPrinter.ResolveSettings(_nodeLimit, _categoryNames(13), 13, 13, 3, _columnHeaders, _activeSections, _categoryNames, _rulers, _sections, _headerType)
+           ReportPrinter.WritePictureSection(_nodeLimit, _categoryNames(13), 13, 13, 3, _columnHeaders, _activeSections, _categoryNames, _rulers, _sections, _headerType)
         End If
 
         ReportPrinter.ReserveSectionSlots(_exportFormat, _activeSections, _sections, _categoryNames)

@@ -199,7 +199,7 @@ L2900:
 
         If _fontSize <> 0 Then
             _reportSection.FirstSectionTitle = 1
-            ReportPrinter.ResolveSettings(_endRow, StringTable.GetString(800610), 101, 118, 9,
+            ReportPrinter.WritePictureSection(_endRow, StringTable.GetString(800610), 101, 118, 9,
                 _summaryValues, _rulerCount, _columnHeaders, _rulers, _sectionList, _reportSection)
         End If
 
@@ -215,7 +215,7 @@ L2900:
         If _sectionEnd = 0 Then WriteSupportVectorReport()
         If _boxHeight <> 0 Then
             _reportSection.FirstSectionTitle = 1
-            ReportPrinter.ResolveSettings(_startRow, StringTable.GetString(806550), 120, 119, 9, _
+            ReportPrinter.WritePictureSection(_startRow, StringTable.GetString(806550), 120, 119, 9, _
                 _summaryLabels, _rulerCount, _columnHeaders, _rulers, _sectionList, _reportSection)
         End If
 

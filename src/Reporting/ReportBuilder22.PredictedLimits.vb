@@ -164,7 +164,7 @@ Partial Friend NotInheritable Class ReportBuilder22
             _document.PictureSizeFlag = Results.PictureSizeFlag
             _document.FirstSectionTitle = 1
             TStrn = Tab & "Tolerance Limits for " & s
-            Call ReportPrinter.ResolveSettings(PictureCount, TStrn, 212, 212, 3, Headers, _sectionCount, Labels, _rulers, _sections, _document)
+            Call ReportPrinter.WritePictureSection(PictureCount, TStrn, 212, 212, 3, Headers, _sectionCount, Labels, _rulers, _sections, _document)
         End If
 
 

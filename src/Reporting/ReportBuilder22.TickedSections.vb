@@ -83,7 +83,7 @@ Partial Friend NotInheritable Class ReportBuilder22
         ' Nothing is resolved or written unless the row count is positive.
         If _rowsPerPage > 0 Then
             _document.FirstSectionTitle = 1
-            ReportPrinter.ResolveSettings(_rowsPerPage, StringTable.GetString(796367), 138, 139, 3, _groupNames, _sectionCount, Labels, _rulers, _sections, _document)
+            ReportPrinter.WritePictureSection(_rowsPerPage, StringTable.GetString(796367), 138, 139, 3, _groupNames, _sectionCount, Labels, _rulers, _sections, _document)
         End If
     End Sub
     '*******************************************************************************************

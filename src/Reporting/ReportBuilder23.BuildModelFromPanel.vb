@@ -447,7 +447,7 @@ Partial Friend NotInheritable Class ReportBuilder23
             WriteSummaryReport()
         End If
 
-        ' Starts from zero for the sections below. ResolveSettings runs only if the count ends
+        ' Starts from zero for the sections below. WritePictureSection runs only if the count ends
         ' above zero.
         _outputCount = 0
         If _rulerList(32).ParmString(0) <> 0 Then
@@ -475,7 +475,7 @@ Partial Friend NotInheritable Class ReportBuilder23
         If _outputCount > 0 Then
 
             _header.FirstSectionTitle = 1
-            Call ReportPrinter.ResolveSettings(_outputCount, _notes(13), 13, 13, 3, _outputNames, _sectionCount, _notes, _rulers, _sections, _header)
+            Call ReportPrinter.WritePictureSection(_outputCount, _notes(13), 13, 13, 3, _outputNames, _sectionCount, _notes, _rulers, _sections, _header)
         End If
 
         Call ReportPrinter.ReserveSectionSlots(_pageOffset, _sectionCount, _sections, _notes)

@@ -81,7 +81,7 @@ Partial Friend NotInheritable Class ReportBuilder24
 		If _annotationItems(230).ParagraphValues(0) <> 0 Then BuildObservationPage()
 		If _marginRight > 0 Then
 			_header.FirstSectionTitle = 1
-			Call ReportPrinter.ResolveSettings(_marginRight, StringTable.GetString(796367), 138, 139, 3, _inputNames, _sectionIndex, _labelTexts, _rulers, _sectionLists, _header)
+			Call ReportPrinter.WritePictureSection(_marginRight, StringTable.GetString(796367), 138, 139, 3, _inputNames, _sectionIndex, _labelTexts, _rulers, _sectionLists, _header)
 		End If
 		
 	End Sub

@@ -39,7 +39,7 @@ Partial Friend NotInheritable Class ReportBuilder24
             If _linesOnPage = 0 Then
                 ShowTitle(xtemp)
                 ' This check runs only when a page title has just been written. Exit Sub then
-                ' skips the method note, the section breaks and ResolveSettings as well as the
+                ' skips the method note, the section breaks and WritePictureSection as well as the
                 ' rows.
                 If _modelResults.BT.Trouble Then
                     ReportPrinter.WriteCells(StringTable.GetString(928400), 0, _header)
@@ -132,7 +132,7 @@ Partial Friend NotInheritable Class ReportBuilder24
             _header.PictureSizeFlag = _modelResults.PictureSizeFlag
             _header.FirstSectionTitle = 1
 
-            ReportPrinter.ResolveSettings(_fontSize, StringTable.GetString(651719), 212, 212, 3, _extraLabels, _sectionIndex, _labelTexts, _rulers, _sectionLists, _header)
+            ReportPrinter.WritePictureSection(_fontSize, StringTable.GetString(651719), 212, 212, 3, _extraLabels, _sectionIndex, _labelTexts, _rulers, _sectionLists, _header)
         End If
     End Sub
 

@@ -217,7 +217,7 @@ Partial Friend NotInheritable Class ReportBuilder26
                 _reportDocument.TitleRuler = _rulers(0)
                 _reportDocument.PictureSizeFlag = 12
                 _reportDocument.FirstSectionTitle = 1
-                ReportPrinter.ResolveSettings(_plotStyle, StringTable.GetString(727269) & _reportName, 2, 1, 1, _sectionTitles, _distinctCount, _columnLabels, _rulers, _sectionList, _reportDocument)
+                ReportPrinter.WritePictureSection(_plotStyle, StringTable.GetString(727269) & _reportName, 2, 1, 1, _sectionTitles, _distinctCount, _columnLabels, _rulers, _sectionList, _reportDocument)
                 ReportPrinter.ReserveSectionSlots(0, _distinctCount, _sectionList, _columnLabels)
                 ReportPrinter.WriteBlankLine(_reportDocument)
             End If

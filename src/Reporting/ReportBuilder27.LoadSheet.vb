@@ -231,7 +231,7 @@ Partial Friend NotInheritable Class ReportBuilder27
                 ' during this run.
                 If RowStart > 0 Then
                     Header.FirstSectionTitle = 1
-                    ReportPrinter.ResolveSettings(RowStart, ReportTexts(36), 36, 56, 10, RowHeaders, SectionCount, ReportTexts, _rulers, Sections, Header)
+                    ReportPrinter.WritePictureSection(RowStart, ReportTexts(36), 36, 56, 10, RowHeaders, SectionCount, ReportTexts, _rulers, Sections, Header)
                 End If
 
             End If

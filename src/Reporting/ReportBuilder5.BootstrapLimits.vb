@@ -51,7 +51,7 @@ Private Sub WriteBootstrapLimits()
 
         ' The title page is written before the Trouble check. A failed bootstrap therefore still
         ' gets a title and two message lines, but skips every later section, the notes and
-        ' ResolveSettings.
+        ' WritePictureSection.
         If _linesOnPage = 0 Then
             WriteTitlePage(TempStr)
             If _model.BT.Trouble <> 0 Then
@@ -167,17 +167,17 @@ Private Sub WriteBootstrapLimits()
     _clTypeText = ""
 
     ReportPrinter.WriteBlankLine(_header)
-    ' This resizes _errors to five empty slots, 0 to 4, before the notes and ResolveSettings use
+    ' This resizes _errors to five empty slots, 0 to 4, before the notes and WritePictureSection use
     ' it.
     ReDim _errors(4)
 
     AppendBtNotes()
 
-    ' ResolveSettings runs only when at least one row was recorded.
+    ' WritePictureSection runs only when at least one row was recorded.
     If _lastRow > 0 Then
         _header.PictureSizeFlag = _model.PictureSizeFlag
         _header.FirstSectionTitle = 1
-        ReportPrinter.ResolveSettings(_lastRow, StringTable.GetString(651719), 212, 212, 3, _errors, _sectionCount, _captions, _rulers, _sectionLists, _header)
+        ReportPrinter.WritePictureSection(_lastRow, StringTable.GetString(651719), 212, 212, 3, _errors, _sectionCount, _captions, _rulers, _sectionLists, _header)
     End If
 
 

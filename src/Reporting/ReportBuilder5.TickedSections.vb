@@ -124,7 +124,7 @@ Partial Friend NotInheritable Class ReportBuilder5
         ' Settings are resolved only if some section has produced a column.
         If _lastColumn > 0 Then
             _header.FirstSectionTitle = 1
-            ReportPrinter.ResolveSettings(_lastColumn, StringTable.GetString(796367), 138, 139, 3, _outputLabels, _sectionCount, _captions, _rulers, _sectionLists, _header)
+            ReportPrinter.WritePictureSection(_lastColumn, StringTable.GetString(796367), 138, 139, 3, _outputLabels, _sectionCount, _captions, _rulers, _sectionLists, _header)
         End If
 
     End Sub

@@ -173,7 +173,7 @@ Partial Friend NotInheritable Class ReportBuilder6
 		If _colorIndex > 0 Then
 			'****** Notes in Section 1
 			_header.FirstSectionTitle = 1
-			ReportPrinter.ResolveSettings(_colorIndex, _labels2(138), 138, 139, 21, _labels, _sectionIndex, _labels2, _rulers, _sectionList, _header)
+			ReportPrinter.WritePictureSection(_colorIndex, _labels2(138), 138, 139, 21, _labels, _sectionIndex, _labels2, _rulers, _sectionList, _header)
 		End If
 
 	End Sub

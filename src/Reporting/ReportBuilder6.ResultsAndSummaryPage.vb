@@ -92,7 +92,7 @@ Partial Friend NotInheritable Class ReportBuilder6
 		If _decimalPlaces > 0 Then
 			_header.PictureSizeFlag = _regressionModel.PictureSizeFlag
 			_header.FirstSectionTitle = 1
-			ReportPrinter.ResolveSettings(_decimalPlaces, StringTable.GetString(858604), 212, 212, 21, _categories, _sectionIndex, _labels2, _rulers, _sectionList, _header)
+			ReportPrinter.WritePictureSection(_decimalPlaces, StringTable.GetString(858604), 212, 212, 21, _categories, _sectionIndex, _labels2, _rulers, _sectionList, _header)
 		End If
 	End Sub
 

@@ -27,7 +27,7 @@ Partial Friend NotInheritable Class ReportBuilder8
       Call StartNewPage()
 
       ' A bootstrap problem prints only the two messages and leaves, so the method summary, notes,
-      ' coefficient blocks and ResolveSettings are all skipped.
+      ' coefficient blocks and WritePictureSection are all skipped.
       If _regression.BT.Trouble <> 0 Then
          ReportPrinter.WriteCells(StringTable.GetString(928400), 0, _document)
          ReportPrinter.WriteCells(StringTable.GetString(928523), 0, _document)
@@ -136,7 +136,7 @@ Partial Friend NotInheritable Class ReportBuilder8
       If _iterationCount > 0 Then
          _document.PictureSizeFlag = _regression.PictureSizeFlag
          _document.FirstSectionTitle = 1
-         Call ReportPrinter.ResolveSettings(_iterationCount, StringTable.GetString(858604), 58, 58, 21, _captions, _sectionCount, _labelsText, _rulers, _sectionLists, _document)
+         Call ReportPrinter.WritePictureSection(_iterationCount, StringTable.GetString(858604), 58, 58, 21, _captions, _sectionCount, _labelsText, _rulers, _sectionLists, _document)
       End If
    End Sub
 

@@ -88,7 +88,7 @@ Partial Friend NotInheritable Class ReportBuilder8
             ' PictureSizeFlag.
             _document.PictureSizeFlag = _regression.PictureSizeXY
             _document.FirstSectionTitle = 1
-            Call ReportPrinter.ResolveSettings(_firstSectionCount, StringTable.GetString(844988), 4, 4, 21, _footerNames, _sectionCount, _labelsText, _rulers, _sectionLists, _document)
+            Call ReportPrinter.WritePictureSection(_firstSectionCount, StringTable.GetString(844988), 4, 4, 21, _footerNames, _sectionCount, _labelsText, _rulers, _sectionLists, _document)
         End If
 
         If (_cells(22).Values(0) <> 0) Then
@@ -131,7 +131,7 @@ Partial Friend NotInheritable Class ReportBuilder8
             Call NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(953286))
             _document.PictureSizeFlag = _regression.PictureSizeFlag
             _document.FirstSectionTitle = 1
-            Call ReportPrinter.ResolveSettings(_extraSectionCount, StringTable.GetString(852690), 4, 4, 21, _comparisonNames, _sectionCount, _labelsText, _rulers, _sectionLists, _document)
+            Call ReportPrinter.WritePictureSection(_extraSectionCount, StringTable.GetString(852690), 4, 4, 21, _comparisonNames, _sectionCount, _labelsText, _rulers, _sectionLists, _document)
         End If
         ' This note is appended whether or not any comparison sections were laid out.
         Call NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(953309))

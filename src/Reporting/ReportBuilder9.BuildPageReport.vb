@@ -284,7 +284,7 @@ Partial Friend NotInheritable Class ReportBuilder9
                 I = I + Number81
                 CurrentHeight.FirstSectionTitle = 1
                 CurrentHeight.PictureSizeFlag = 0
-                ReportPrinter.ResolveSettings(Number75, Labels06(77), 77, 76, 9, Labels07, Number74, Labels06, Rulers, SectionLists, CurrentHeight)
+                ReportPrinter.WritePictureSection(Number75, Labels06(77), 77, 76, 9, Labels07, Number74, Labels06, Rulers, SectionLists, CurrentHeight)
             End If
             ProgressReporter.DoEvents()
         End If

@@ -409,10 +409,10 @@ Partial Module ReportPrinter
     End Sub
 
     ''' <summary>
-    ''' Starts a picture section with only a title. Both extra text fields handed to
-    ''' WritePictureSection are empty strings.
+    ''' Starts a picture section with only a title. Both extra text fields handed to the full
+    ''' WritePictureSection overload are empty strings.
     ''' </summary>
-    Public Sub ResolveSettings(ByRef sectionIndex As Integer, ByRef title As String, ByRef setting1 As Integer, ByRef setting2 As Integer, ByRef setting3 As Integer, ByRef lines() As String, ByRef lineCount As Integer, ByRef labels() As String, ByRef rulers() As ReportTypes.RulerType, ByRef sections() As ReportTypes.SectionListType, ByRef header As ReportTypes.HeType)
+    Public Sub WritePictureSection(ByRef sectionIndex As Integer, ByRef title As String, ByRef setting1 As Integer, ByRef setting2 As Integer, ByRef setting3 As Integer, ByRef lines() As String, ByRef lineCount As Integer, ByRef labels() As String, ByRef rulers() As ReportTypes.RulerType, ByRef sections() As ReportTypes.SectionListType, ByRef header As ReportTypes.HeType)
         ' The two "" literals are not caller variables. Even if WritePictureSection assigns to
         ' those positions by reference, the change lands in a temporary and never reaches the
         ' caller. The other ByRef arguments are the caller's own variables.
@@ -423,7 +423,7 @@ Partial Module ReportPrinter
     ''' Same as the overload above, but with a subtitle. The subtitle goes into the fourth position,
     ''' and the third position stays empty.
     ''' </summary>
-    Public Sub ResolveSettings(ByRef sectionIndex As Integer, ByRef title As String, ByRef subtitle As String, ByRef setting1 As Integer, ByRef setting2 As Integer, ByRef setting3 As Integer, ByRef lines() As String, ByRef lineCount As Integer, ByRef labels() As String, ByRef rulers() As ReportTypes.RulerType, ByRef sections() As ReportTypes.SectionListType, ByRef header As ReportTypes.HeType)
+    Public Sub WritePictureSection(ByRef sectionIndex As Integer, ByRef title As String, ByRef subtitle As String, ByRef setting1 As Integer, ByRef setting2 As Integer, ByRef setting3 As Integer, ByRef lines() As String, ByRef lineCount As Integer, ByRef labels() As String, ByRef rulers() As ReportTypes.RulerType, ByRef sections() As ReportTypes.SectionListType, ByRef header As ReportTypes.HeType)
         ' Only the third argument is a literal here. Whatever WritePictureSection writes to the
         ' subtitle position can reach the caller's variable, because subtitle is ByRef.
         WritePictureSection(sectionIndex, title, "", subtitle, setting1, setting2, setting3, lines, lineCount, labels, rulers, sections, header)

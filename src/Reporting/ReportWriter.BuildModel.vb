@@ -392,7 +392,7 @@ Partial Friend NotInheritable Class ReportWriter
 
         If _labelCount > 0 Then
             Header.FirstSectionTitle = 1
-            ReportPrinter.ResolveSettings(_labelCount, _columnHeaders(13), 13, 13, 3, _columnLabels, _sectionCount, _columnHeaders, _rulers, _sections, Header)
+            ReportPrinter.WritePictureSection(_labelCount, _columnHeaders(13), 13, 13, 3, _columnLabels, _sectionCount, _columnHeaders, _rulers, _sections, Header)
         End If
 
         ReportPrinter.ReserveSectionSlots(_colorIndex, _sectionCount, _sections, _columnHeaders)

@@ -57,7 +57,7 @@ Friend NotInheritable Class ReportWriter2
             If CInt(cells(switches(k)).Values(0)) <> 0 Then ReportWriter3.WriteReport(sections(k), _km, _rows, _titles, _rulers, _he, panel)
         Next
         DrawPlots(cells, panel)
-        ReportPrinter.ResolveSettings(_plotCount, _titles(36), 36, 84, 3, _plotNames, _sectionCount, _titles, _rulers, _sectionList, _he)
+        ReportPrinter.WritePictureSection(_plotCount, _titles(36), 36, 84, 3, _plotNames, _sectionCount, _titles, _rulers, _sectionList, _he)
         panel.WriteProcSettingsReport(1, _he)
 L0:
         ReportPrinter.RefreshPageDisplay(True)

@@ -106,7 +106,7 @@ Namespace Reporting
             Next
             If _sectionCount > 0 Then
                 HeData.FirstSectionTitle = 1
-                ReportPrinter.ResolveSettings(_sectionCount, StringTable.GetString(859894), 22, 22, 9, _sectionTitles, SectionCount, RowNames, _rulers, _sectionLists, HeData)
+                ReportPrinter.WritePictureSection(_sectionCount, StringTable.GetString(859894), 22, 22, 9, _sectionTitles, SectionCount, RowNames, _rulers, _sectionLists, HeData)
             End If
             ' The explanatory table needs data in both columns and a nonzero Chi.
             If _columns(1).Measure.N > 0 And _columns(2).Measure.N > 0 And Chi <> 0 Then

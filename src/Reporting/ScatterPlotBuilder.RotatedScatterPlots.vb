@@ -96,7 +96,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
 
         If _sectionCount > 0 Then
             HeData.FirstSectionTitle = 1
-            ReportPrinter.ResolveSettings(_sectionCount, StringTable.GetString(637710), 24, 24, 9, _sectionTitles, SectionCount, RowNames, _rulers, _sectionLists, HeData)
+            ReportPrinter.WritePictureSection(_sectionCount, StringTable.GetString(637710), 24, 24, 9, _sectionTitles, SectionCount, RowNames, _rulers, _sectionLists, HeData)
         End If
 
         ' The explanatory text is written only when both column means are positive and Chi is
@@ -201,7 +201,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
 
         If _sectionCount > 0 Then
             HeData.FirstSectionTitle = 1
-            ReportPrinter.ResolveSettings(_sectionCount, StringTable.GetString(859837), 21, 21, 9, _sectionTitles, SectionCount, RowNames, _rulers, _sectionLists, HeData)
+            ReportPrinter.WritePictureSection(_sectionCount, StringTable.GetString(859837), 21, 21, 9, _sectionTitles, SectionCount, RowNames, _rulers, _sectionLists, HeData)
         End If
 
         ' The explanatory text is written only when both column means are positive and Chi is

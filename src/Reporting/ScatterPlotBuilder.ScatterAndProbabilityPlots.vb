@@ -86,7 +86,7 @@ Private Sub BuildScatterPlot()
     ' Section settings are resolved only when the plot produced at least one section.
     If _sectionCount > 0 Then
         HeData.FirstSectionTitle = 1
-        Call ReportPrinter.ResolveSettings(_sectionCount, StringTable.GetString(859772), 20, 20, 9, _sectionTitles, SectionCount, RowNames, _rulers, _sectionLists, HeData)
+        Call ReportPrinter.WritePictureSection(_sectionCount, StringTable.GetString(859772), 20, 20, 9, _sectionTitles, SectionCount, RowNames, _rulers, _sectionLists, HeData)
     End If
 
     'Default help message
@@ -210,7 +210,7 @@ Private Sub BuildProbabilityPlot()
 
     If _sectionCount > 0 Then
         HeData.FirstSectionTitle = 1
-        Call ReportPrinter.ResolveSettings(_sectionCount, StringTable.GetString(599257), 23, 23, 9, _sectionTitles, SectionCount, RowNames, _rulers, _sectionLists, HeData)
+        Call ReportPrinter.WritePictureSection(_sectionCount, StringTable.GetString(599257), 23, 23, 9, _sectionTitles, SectionCount, RowNames, _rulers, _sectionLists, HeData)
     End If
 
     'Default help message

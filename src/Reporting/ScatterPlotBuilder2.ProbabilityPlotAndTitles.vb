@@ -136,7 +136,7 @@ Namespace Reporting
 			If EndColumn > 0 Then
 				_reportTable.PictureSizeFlag = 1
 				_reportTable.FirstSectionTitle = 1
-				Call ReportPrinter.ResolveSettings(EndColumn, Labels2(36), 36, 84, 3, Categories,
+				Call ReportPrinter.WritePictureSection(EndColumn, Labels2(36), 36, 84, 3, Categories,
 					StartRow, Labels2, Rulers, Sections, _reportTable)
 			End If
 			' This section uses the group names and picture size flag 0, where the section above
@@ -144,7 +144,7 @@ Namespace Reporting
 			If StartColumn > 0 Then
 				_reportTable.PictureSizeFlag = 0
 				_reportTable.FirstSectionTitle = 1
-				Call ReportPrinter.ResolveSettings(StartColumn, Labels2(36), 36, 84, 3, GroupNames,
+				Call ReportPrinter.WritePictureSection(StartColumn, Labels2(36), 36, 84, 3, GroupNames,
 					StartRow, Labels2, Rulers, Sections, _reportTable)
 			End If
 		End Sub

@@ -159,7 +159,7 @@ Friend NotInheritable Class ScatterPlotReport
             subst.X = If(useLog, "Log10 " & vars(1).VarName, vars(1).VarName)
             subst.Y = "Proportion responding"
             PlotWriter.DrawLinePlot(PlotWriter.ChartState.Standard, k, lines, subst, 15, 16, plotCount, plotNames, cells, panel)
-            ReportPrinter.ResolveSettings(plotCount, "Probit analysis", 1, 1, 3, plotNames, sectionCount, plotNames, rulers, sections, he)
+            ReportPrinter.WritePictureSection(plotCount, "Probit analysis", 1, 1, 3, plotNames, sectionCount, plotNames, rulers, sections, he)
         End If
         panel.WriteProcSettingsReport(1, he)
         ReportPrinter.RefreshPageDisplay(True)

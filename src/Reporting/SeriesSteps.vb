@@ -198,7 +198,7 @@ Module SeriesSteps
         ReportPrinter.WriteBlankLine(he)
         he.PictureSizeFlag = 0
         he.FirstSectionTitle = 1
-        ReportPrinter.ResolveSettings(count, title, 30, 30, 7, plots, sectionCount, captions, rulers, sections, he)
+        ReportPrinter.WritePictureSection(count, title, 30, 30, 7, plots, sectionCount, captions, rulers, sections, he)
     End Sub
 
     ''' <summary>

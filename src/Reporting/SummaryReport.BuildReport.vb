@@ -246,7 +246,7 @@ Namespace Reporting
                         ' straight after.
                         _tableFormat.PictureSizeFlag = 8
                         _tableFormat.FirstSectionTitle = 1
-                        Call ReportPrinter.ResolveSettings(Rotation, _messageTexts(137), 137, 139, 3, _variableNames, Bucket, _messageTexts, _rulers, Sections, _tableFormat)
+                        Call ReportPrinter.WritePictureSection(Rotation, _messageTexts(137), 137, 139, 3, _variableNames, Bucket, _messageTexts, _rulers, Sections, _tableFormat)
                         _tableFormat.PictureSizeFlag = 0
                     End If
                     If Evictions <> 0 Then BuildMatrixTable()
@@ -260,7 +260,7 @@ Namespace Reporting
                     If Timeout <> 0 Then WriteReportRows()
                     If LabelIndex > 0 Then
                         _tableFormat.FirstSectionTitle = 1
-                        Call ReportPrinter.ResolveSettings(LabelIndex, _messageTexts(138), 138, 139, 3, Aliases, Bucket, _messageTexts, _rulers, Sections, _tableFormat)
+                        Call ReportPrinter.WritePictureSection(LabelIndex, _messageTexts(138), 138, 139, 3, Aliases, Bucket, _messageTexts, _rulers, Sections, _tableFormat)
                     End If
                     ' A page break goes between factors but not after the last one. The page
                     ' counter restarts for the next factor.

@@ -69,7 +69,7 @@ Friend NotInheritable Class SurvivalReportBuilder
             End If
         Next
         DrawPlots(_km, _rows, cells, panel, 45, 49, 53)
-        ReportPrinter.ResolveSettings(_plotCount, _titles(36), 36, 84, 3, _plotNames, _sectionCount, _titles, _rulers, _sectionList, _he)
+        ReportPrinter.WritePictureSection(_plotCount, _titles(36), 36, 84, 3, _plotNames, _sectionCount, _titles, _rulers, _sectionList, _he)
         ReportPrinter.ReserveSectionSlots(0, _sectionCount, _sectionList, _titles)
         panel.WriteProcSettingsReport(1, _he)
 L0:

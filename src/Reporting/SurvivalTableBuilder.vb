@@ -59,7 +59,7 @@ Friend NotInheritable Class SurvivalTableBuilder
             End If
         Next
         If CInt(cells(64).Values(0)) <> 0 Then DrawCurves(cells, panel)
-        ReportPrinter.ResolveSettings(_plotCount, _titles(36), 36, 84, 3, _plotNames, _sectionCount, _titles, _rulers, _sectionList, _he)
+        ReportPrinter.WritePictureSection(_plotCount, _titles(36), 36, 84, 3, _plotNames, _sectionCount, _titles, _rulers, _sectionList, _he)
         panel.WriteProcSettingsReport(1, _he)
 L0:
         ReportPrinter.RefreshPageDisplay(True)

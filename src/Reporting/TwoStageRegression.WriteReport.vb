@@ -326,7 +326,7 @@ Partial Friend NotInheritable Class TwoStageRegression
 
          If _sectionIndex > 0 Then
             _report.FirstSectionTitle = 1
-            Call ReportPrinter.ResolveSettings(_sectionIndex, _labelTable(138), 138, 139, 3, _sectionNames, _rulerPosition, _labelTable, _rulers, _sectionLists, _report)
+            Call ReportPrinter.WritePictureSection(_sectionIndex, _labelTable(138), 138, 139, 3, _sectionNames, _rulerPosition, _labelTable, _rulers, _sectionLists, _report)
          End If
 
          ' A page break separates consecutive responses, but none follows the last one.

@@ -104,7 +104,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
 			_heSection.FirstSectionTitle = 1
 
 
-			ReportPrinter.ResolveSettings(_eventCount, _labels(36), 36, 84, 3, _covariateNames, _sectionCount, _
+			ReportPrinter.WritePictureSection(_eventCount, _labels(36), 36, 84, 3, _covariateNames, _sectionCount, _
 			 _labels, _rulers, _sectionList, _heSection)
 		End If
 	End Sub

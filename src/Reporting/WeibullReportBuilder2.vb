@@ -257,7 +257,7 @@ Friend NotInheritable Class WeibullReportBuilder2
             subst.X = name
             PlotWriter.DrawLinePlot(kinds(p), points, lines, subst, plotCells(p), plotCells(p) + 1, plotCount, plotNames, cells, panel)
         Next
-        ReportPrinter.ResolveSettings(plotCount, If(_gamma, "Gamma fit", "Beta fit"), 1, 1, 3, plotNames, sectionCount, plotNames, _rulers, sections, _he)
+        ReportPrinter.WritePictureSection(plotCount, If(_gamma, "Gamma fit", "Beta fit"), 1, 1, 3, plotNames, sectionCount, plotNames, _rulers, sections, _he)
     End Sub
 
 End Class

@@ -68,7 +68,7 @@ Namespace Reporting
                     _heType.FirstSectionTitle = 1
 
                     ' This passes all of _labelNamesA, with _plotFlags(1) as the count.
-                    ReportPrinter.ResolveSettings(_plotFlags(1), _noteTexts(129) & _outputPath, 129, 130, 7, _labelNamesA, _rulerCount2, _noteTexts, _rulers, _sectionList, _heType)
+                    ReportPrinter.WritePictureSection(_plotFlags(1), _noteTexts(129) & _outputPath, 129, 130, 7, _labelNamesA, _rulerCount2, _noteTexts, _rulers, _sectionList, _heType)
 
                 End If
             End If
@@ -124,7 +124,7 @@ Namespace Reporting
 
                             _heType.FirstSectionTitle = 1
 
-                            ReportPrinter.ResolveSettings(1, _noteTexts(131) & _inputPath, 131, 132, 7, sectionNames, _rulerCount2, _noteTexts, _rulers, _sectionList, _heType)
+                            ReportPrinter.WritePictureSection(1, _noteTexts(131) & _inputPath, 131, 132, 7, sectionNames, _rulerCount2, _noteTexts, _rulers, _sectionList, _heType)
 
                         End If
                     End If

@@ -43,7 +43,7 @@ Namespace Reporting
                         _chartTitle = _dataLabel
                     End If
                     _header.FirstSectionTitle = 1
-                    ReportPrinter.ResolveSettings(GroupIndexes(1), _columnHeaders(129) & _chartTitle, 129, 130, 7, AxisLabels, _sectionCount, _columnHeaders, _rulers, _sectionList, _header)
+                    ReportPrinter.WritePictureSection(GroupIndexes(1), _columnHeaders(129) & _chartTitle, 129, 130, 7, AxisLabels, _sectionCount, _columnHeaders, _rulers, _sectionList, _header)
                 End If
 
             End If
@@ -100,7 +100,7 @@ Namespace Reporting
                         If GroupIndexes(2) >= ChartIndex Then
                             groupLabels(1) = _rowLabels(ChartIndex)
                             _header.FirstSectionTitle = 1
-                            ReportPrinter.ResolveSettings(1, _columnHeaders(131) & _labelPrefix, 131, 132, 7, groupLabels, _sectionCount, _columnHeaders, _rulers, _sectionList, _header)
+                            ReportPrinter.WritePictureSection(1, _columnHeaders(131) & _labelPrefix, 131, 132, 7, groupLabels, _sectionCount, _columnHeaders, _rulers, _sectionList, _header)
                         End If
                     End If
 

@@ -39,7 +39,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
 					SecondLabel = ReportTitle
 				End If
 				HeInfo.FirstSectionTitle = 1
-				ReportPrinter.ResolveSettings(DisplayOrder(1), LabelTexts(129) & SecondLabel, 129, 130, 7, FirstTexts, SectionCount, LabelTexts, _rulers, SectionList, HeInfo)
+				ReportPrinter.WritePictureSection(DisplayOrder(1), LabelTexts(129) & SecondLabel, 129, 130, 7, FirstTexts, SectionCount, LabelTexts, _rulers, SectionList, HeInfo)
 			End If
 		End If
 
@@ -84,7 +84,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
 					If (DisplayOrder(2) >= FirstSection) Then
 						VarNames2(1) = _rowTitles(FirstSection)
 						HeInfo.FirstSectionTitle = 1
-						ReportPrinter.ResolveSettings(1, LabelTexts(131) & FirstLabel, 131, 132, 7, VarNames2, SectionCount, LabelTexts, _rulers, SectionList, HeInfo)
+						ReportPrinter.WritePictureSection(1, LabelTexts(131) & FirstLabel, 131, 132, 7, VarNames2, SectionCount, LabelTexts, _rulers, SectionList, HeInfo)
 					End If
 				End If
 				If (ThirdSection <> 0) Then WriteExceptionRows()

@@ -133,11 +133,11 @@ Partial Friend NotInheritable Class XbarChartCalculator
                 Else : _chartLabel = Title
                 End If
 
-                ' FirstSectionTitle is set to 1 again before each ResolveSettings call that writes
+                ' FirstSectionTitle is set to 1 again before each WritePictureSection call that writes
                 ' a heading.
                 HeadKind.FirstSectionTitle = 1
 
-                ReportPrinter.ResolveSettings(Faces(1), _messages(129) & _chartLabel, 129, 130, 7, Keys, Sampling, _messages, _rulers, SectionList, HeadKind)
+                ReportPrinter.WritePictureSection(Faces(1), _messages(129) & _chartLabel, 129, 130, 7, Keys, Sampling, _messages, _rulers, SectionList, HeadKind)
 
             End If
         End If
@@ -190,7 +190,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
                     HeadKind.PictureSizeFlag = 1
 
                     ' BoundLab carries one label, at index 1, which matches the count of 1 passed
-                    ' to ResolveSettings below.
+                    ' to WritePictureSection below.
                     ReDim BoundLab(1)
                     ' Rows numbered above Faces(2) get no heading. Labels is read only up to index
                     ' Faces(2).
@@ -199,7 +199,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
 
                         HeadKind.FirstSectionTitle = 1
 
-                        ReportPrinter.ResolveSettings(1, _messages(131) & Description, 131, 132, 7, BoundLab, Sampling, _messages, _rulers, SectionList, HeadKind)
+                        ReportPrinter.WritePictureSection(1, _messages(131) & Description, 131, 132, 7, BoundLab, Sampling, _messages, _rulers, SectionList, HeadKind)
 
                     End If
                 End If

@@ -121,7 +121,7 @@ Friend NotInheritable Class XbarReportWriter
             subst.X = "Run"
             subst.Y = ColumnWriter.FormatFactor(New Factors.FactorType With {.Var = vars(1)}, 0, 0)
             PlotDrawing.RenderPlot(PlotDrawing.PlotLineStyles.Individuals, n, lines, subst, 13, 14, plotCount, plotNames, 0, "", cells, panel, 0)
-            ReportPrinter.ResolveSettings(plotCount, "Levey-Jennings chart", 1, 1, 3, plotNames, sectionCount, plotNames, rulers, sections, he)
+            ReportPrinter.WritePictureSection(plotCount, "Levey-Jennings chart", 1, 1, 3, plotNames, sectionCount, plotNames, rulers, sections, he)
         End If
         panel.WriteProcSettingsReport(1, he)
         ReportPrinter.RefreshPageDisplay(True)

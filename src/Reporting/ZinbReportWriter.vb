@@ -297,7 +297,7 @@ Partial Friend NotInheritable Class ZinbReportWriter
 
 		If _iterationLimit > 0 Then
 			Report.FirstSectionTitle = 1
-			ReportPrinter.ResolveSettings(_iterationLimit, _labels(13), 13, 13, 3, _headers, _sectionCount, _labels, _rulers, _sectionLists, Report)
+			ReportPrinter.WritePictureSection(_iterationLimit, _labels(13), 13, 13, 3, _headers, _sectionCount, _labels, _rulers, _sectionLists, Report)
 		End If
 		ReportPrinter.ReserveSectionSlots(0, _sectionCount, _sectionLists, _labels)
 		_panelForm.WriteProcSettingsReport(1, Report)
