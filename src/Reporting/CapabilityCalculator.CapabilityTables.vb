@@ -83,10 +83,10 @@ Partial Friend NotInheritable Class CapabilityCalculator
         Call ReportPrinter.ApplyTabStops(Rulers(5), Orientation)
         ' The first heading row is written without underline, the second (after -1) with it.
         Orientation.Underline = 0
-        Call ReportPrinter.Invoke(Tokens(7), 0, Tokens(8), 0, Tokens(105), 0, Tokens(107), 0, Tokens(106), 0,
+        Call ReportPrinter.WriteRow(Tokens(7), 0, Tokens(8), 0, Tokens(105), 0, Tokens(107), 0, Tokens(106), 0,
             Tokens(105), 0, Tokens(107), 0, Tokens(106), 0, Tokens(109), 0, Orientation)
         Orientation.Underline = -1
-        Call ReportPrinter.Invoke(Tokens(104), 0, Tokens(104), 0, Tokens(38), 0, Tokens(38), 0, Tokens(38), 0,
+        Call ReportPrinter.WriteRow(Tokens(104), 0, Tokens(104), 0, Tokens(38), 0, Tokens(38), 0, Tokens(38), 0,
             Tokens(108), 0, Tokens(108), 0, Tokens(108), 0, Tokens(115), 0, Orientation)
         Call ReportPrinter.ApplyFormatting(Orientation, 0, 0)
         Call ReportPrinter.ApplyTabStops(Rulers(8), Orientation)
@@ -176,7 +176,7 @@ Partial Friend NotInheritable Class CapabilityCalculator
                 Power = 100 * QcParams.Freq(Layer, Marker) / QcParams.capcount(Layer) - 100 * Scaling
                 Payloads(8) = ValueFormatter.FormatValue(Power, StringTable.GetString(907501))
                 Payloads(9) = ValueFormatter.FormatValue(Height, StringTable.GetString(894086))
-                Call ReportPrinter.Invoke(Payloads(1), Index, Payloads(2), Index, Payloads(3), Index, Payloads(4), Index, Payloads(5), Index,
+                Call ReportPrinter.WriteRow(Payloads(1), Index, Payloads(2), Index, Payloads(3), Index, Payloads(4), Index, Payloads(5), Index,
                     Payloads(6), Index, Payloads(7), Index, Payloads(8), Index, Payloads(9), Index, Orientation)
             Next Marker
         Else
@@ -195,7 +195,7 @@ Partial Friend NotInheritable Class CapabilityCalculator
         Payloads(7) = ValueFormatter.FormatValue(100, StringTable.GetString(907501))
         Payloads(8) = ValueFormatter.FormatValue(0, StringTable.GetString(907501))
         Payloads(9) = ValueFormatter.FormatValue(Left, StringTable.GetString(894086))
-        Call ReportPrinter.Invoke(Tokens(48), 0, StringTable.GetString(50054), 0, Payloads(3), Index, Payloads(4), Index, Payloads(5), Index,
+        Call ReportPrinter.WriteRow(Tokens(48), 0, StringTable.GetString(50054), 0, Payloads(3), Index, Payloads(4), Index, Payloads(5), Index,
             Payloads(6), Index, Payloads(7), Index, Payloads(8), Index, Payloads(9), Index, Orientation)
         Call ReportPrinter.WriteBlankLine(Orientation)
 

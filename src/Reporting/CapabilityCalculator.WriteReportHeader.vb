@@ -61,7 +61,7 @@ Namespace Reporting
             Orientation.Underline = 0
             Call ReportPrinter.WriteCells(Tokens(23), 0, Orientation)
             Orientation.Underline = -1
-            Call ReportPrinter.Invoke(StringTable.GetString(843224), 0, _
+            Call ReportPrinter.WriteRow(StringTable.GetString(843224), 0, _
                 StringTable.GetString(204463), 0, _
                 StringTable.GetString(373436), 0, _
                 Tokens(10), 0, _
@@ -79,7 +79,7 @@ Namespace Reporting
             End If
             ' Each numeric cell is paired with Index and each text cell with 0, so Index applies
             ' only to numbers.
-            Call ReportPrinter.Invoke(Tokens(3) & Title, 0, _
+            Call ReportPrinter.WriteRow(Tokens(3) & Title, 0, _
                 CorrelationMatrix(Layer, 0), Index, _
                 Matrix(Layer, 0), Index, _
                 Grid(Layer, 0), Index, _
@@ -91,7 +91,7 @@ Namespace Reporting
             Else
                 Title = ""
             End If
-            Call ReportPrinter.Invoke(Tokens(4) & Title, 0, _
+            Call ReportPrinter.WriteRow(Tokens(4) & Title, 0, _
                 CorrelationMatrix(Layer, 1), Index, _
                 Matrix(Layer, 1), Index, _
                 Grid(Layer, 1), Index, _
@@ -103,7 +103,7 @@ Namespace Reporting
             Else
                 Title = ""
             End If
-            Call ReportPrinter.Invoke(Tokens(27) & Title, 0, _
+            Call ReportPrinter.WriteRow(Tokens(27) & Title, 0, _
                 CorrelationMatrix(Layer, 2), Index, _
                 Matrix(Layer, 2), Index, _
                 Grid(Layer, 2), Index, _
@@ -117,7 +117,7 @@ Namespace Reporting
             Else
                 Title = ""
             End If
-            Call ReportPrinter.Invoke(Tokens(26) & Title, 0, _
+            Call ReportPrinter.WriteRow(Tokens(26) & Title, 0, _
                 CorrelationMatrix(Layer, 3), Index, _
                 Matrix(Layer, 3), Index, _
                 Grid(Layer, 3), Index, _
