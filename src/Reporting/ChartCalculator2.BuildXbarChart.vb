@@ -553,10 +553,10 @@ Partial Friend NotInheritable Class ChartCalculator2
         If Len(Caption) > 0 Then GoTo l3740
 
         HoverIndex = 1 'set program to 1 for qcxbar chart
-        ' The subgroup means are normalized and the statistics computed before CalculateChart
+        ' The subgroup means are normalized, and the notes and chart written, before CalculateChart
         ' reads them.
         NormalizeSubgroupMeans()
-        ComputeStatistics()
+        UpdateNotesAndPlot()
         CalculateChart()
 
         ReportPrinter.ReserveSectionSlots(HasNotes, LastVisible, Sections, Names)

@@ -1,11 +1,6 @@
 Namespace Reporting
 Partial Friend NotInheritable Class ChartCalculator2
 
-    ''' <summary>The chart of the second pass, drawn after its values are stored.</summary>
-    Private Sub ComputeStatistics()
-        UpdateNotesAndPlot()
-    End Sub
-
     ''' <summary>
     ''' The report's section of each stage: when its option is set (CursorY), the points outside
     ''' their limits between the stage's first and last rows (ControlChartRules.WriteLimitExceptions).
