@@ -349,7 +349,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 		' Label columns are appended after the NumVars response columns. With 3 responses, the
 		' label column goes in slot 4.
 		If _chartParams.LabelVar > 0 Then
-			Call CellWriter.GetFormat(ImportModels.ChartColumnCodes.FormatDefinition, _chartParams.LabelVar, Variable)
+			Call CellWriter.GetVarInfo(ImportModels.ChartColumnCodes.FormatDefinition, _chartParams.LabelVar, Variable)
 			Passes = _chartParams.NumVars + 1
 			ReDim Preserve FactorSet15(Passes)
 			FactorSet15(Passes) = PrimaryFactors(1)
@@ -358,7 +358,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 		End If
 
 		If _chartParams.PointLabelVar > 0 Then
-			Call CellWriter.GetFormat(ImportModels.ChartColumnCodes.FormatDefinition, _chartParams.PointLabelVar, Variable)
+			Call CellWriter.GetVarInfo(ImportModels.ChartColumnCodes.FormatDefinition, _chartParams.PointLabelVar, Variable)
 			' The point label always takes slot NumVars + 2. Because this GetFormat call runs
 			' after the one for the label column, Variable ends up holding the point label's
 			' format when both are set.

@@ -132,10 +132,6 @@ Partial Module CellWriter
         WriteVarInfo(value, code, varNo)
     End Sub
 
-    Sub SetText(ByVal value As Object, ByVal code As ImportModels.ChartColumnCodes, ByVal varNo As Integer)
-        WriteVarInfo(value, code, varNo)
-    End Sub
-
     ''' <summary>
     ''' Fills info with the properties of variable varNo. SaveTempFilter reads the filter saved
     ''' aside in place of the current one.
@@ -158,19 +154,7 @@ Partial Module CellWriter
         GetVarInfo(code, varNo, info)
     End Sub
 
-    Sub GetFormat(ByVal code As ImportModels.ChartColumnCodes, ByVal varNo As Integer, ByRef info As ImportModels.VarInfoType)
-        GetVarInfo(code, varNo, info)
-    End Sub
-
-    Sub GetDefaultFormat(ByVal code As ImportModels.ChartColumnCodes, ByVal varNo As Integer, ByRef info As ImportModels.VarInfoType)
-        GetVarInfo(code, varNo, info)
-    End Sub
-
     Sub LookupVariable(ByVal code As ImportModels.ChartColumnCodes, ByVal varNo As Integer, ByRef info As ImportModels.VarInfoType)
-        GetVarInfo(code, varNo, info)
-    End Sub
-
-    Sub LoadColumnFormat(ByVal code As ImportModels.ChartColumnCodes, ByVal varNo As Integer, ByRef info As ImportModels.VarInfoType)
         GetVarInfo(code, varNo, info)
     End Sub
 
@@ -287,27 +271,11 @@ Partial Module CellWriter
         Return GetDataType(varNo)
     End Function
 
-    Function GetVariableCode(ByVal varNo As Integer) As DataTypes.DataKind
-        Return GetDataType(varNo)
-    End Function
-
-    Function gVarNo(ByVal varNo As Integer) As DataTypes.DataKind
-        Return GetDataType(varNo)
-    End Function
-
     Function V_Type_Val(ByVal varNo As Integer) As DataTypes.DataKind
         Return GetDataType(varNo)
     End Function
 
     Function FindDataType(ByVal varNo As Integer) As DataTypes.DataKind
-        Return GetDataType(varNo)
-    End Function
-
-    Function CVarPtrData(ByVal varNo As Integer) As DataTypes.DataKind
-        Return GetDataType(varNo)
-    End Function
-
-    Function XvDataType(ByVal varNo As Integer) As DataTypes.DataKind
         Return GetDataType(varNo)
     End Function
 

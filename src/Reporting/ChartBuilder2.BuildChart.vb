@@ -379,7 +379,7 @@ Partial Friend NotInheritable Class ChartBuilder2
         Ranks(1) = 0
         Ranks(2) = 0
         If ChartParams.LabelVar > 0 Then
-            CellWriter.GetDefaultFormat(ImportModels.ChartColumnCodes.FormatDefinition, ChartParams.LabelVar, VarInfo)
+            CellWriter.GetVarInfo(ImportModels.ChartColumnCodes.FormatDefinition, ChartParams.LabelVar, VarInfo)
             ' The label column is appended after the response columns at NumVars + 1, and the
             ' point-label column at NumVars + 2. LabelIndex always ends on the last appended
             ' column.
@@ -394,7 +394,7 @@ Partial Friend NotInheritable Class ChartBuilder2
         If ChartParams.PointLabelVar > 0 Then
             ' VarInfo is overwritten here. When both label columns exist, the format applied later
             ' is the point-label column's.
-            CellWriter.GetDefaultFormat(ImportModels.ChartColumnCodes.FormatDefinition, ChartParams.PointLabelVar, VarInfo)
+            CellWriter.GetVarInfo(ImportModels.ChartColumnCodes.FormatDefinition, ChartParams.PointLabelVar, VarInfo)
             LabelIndex = ChartParams.NumVars + 2
             Lookup = LabelIndex
             ReDim Preserve FactorsExtra(LabelIndex)

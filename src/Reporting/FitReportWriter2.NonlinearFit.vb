@@ -536,8 +536,8 @@ Var01:
                 Fit.FPT.Labels.XVar = Fit.FPT.Labels.X
                 Fit.FPT.Labels.YVar = Fit.FPT.Labels.Y
 
-                Fit.FPT.Labels.XVarDataType = CellWriter.CVarPtrData(Fit.XVar)
-                Fit.FPT.Labels.YVarDataType = CellWriter.CVarPtrData(Fit.YVar)
+                Fit.FPT.Labels.XVarDataType = CellWriter.GetDataType(Fit.XVar)
+                Fit.FPT.Labels.YVarDataType = CellWriter.GetDataType(Fit.YVar)
 
                 ProgressReporter.DoEvents()
                 'Print the plot
@@ -575,8 +575,8 @@ Var01:
 
                 ' Only transform number 6 keeps the variable's data kind, and every other
                 ' transform gets kind 0.
-                Fit.FPT.Labels.XVarDataType = CType(If(Fit.FPT.XTransNo = 6, CInt(CellWriter.CVarPtrData(Fit.XVar)), 0), DataTypes.DataKind)
-                Fit.FPT.Labels.YVarDataType = CType(If(Fit.FPT.YTransNo = 6, CInt(CellWriter.CVarPtrData(Fit.YVar)), 0), DataTypes.DataKind)
+                Fit.FPT.Labels.XVarDataType = CType(If(Fit.FPT.XTransNo = 6, CInt(CellWriter.GetDataType(Fit.XVar)), 0), DataTypes.DataKind)
+                Fit.FPT.Labels.YVarDataType = CType(If(Fit.FPT.YTransNo = 6, CInt(CellWriter.GetDataType(Fit.YVar)), 0), DataTypes.DataKind)
 
                 ProgressReporter.DoEvents()
                 'Print the plot

@@ -38,10 +38,10 @@ Partial Friend NotInheritable Class ImportForm
 
 					' Rows is used from index 1.
 					For I = 1 To _varCount
-						CellWriter.SetText(Trim(Me.Rows(I).Name), ImportModels.ChartColumnCodes.Name, I)
-						CellWriter.SetText(Trim(Me.Rows(I).Description), ImportModels.ChartColumnCodes.Label3, I)
-						CellWriter.SetText(GetSpecialDataType(I), ImportModels.ChartColumnCodes.ConfigKey, I)
-						CellWriter.SetText(Trim(Me.Rows(I).Format), ImportModels.ChartColumnCodes.Labels, I)
+						CellWriter.WriteVarInfo(Trim(Me.Rows(I).Name), ImportModels.ChartColumnCodes.Name, I)
+						CellWriter.WriteVarInfo(Trim(Me.Rows(I).Description), ImportModels.ChartColumnCodes.Label3, I)
+						CellWriter.WriteVarInfo(GetSpecialDataType(I), ImportModels.ChartColumnCodes.ConfigKey, I)
+						CellWriter.WriteVarInfo(Trim(Me.Rows(I).Format), ImportModels.ChartColumnCodes.Labels, I)
 					Next I
 					AppContext.ActiveDocument.GetGridForm().GetSpread().ResumeLayout()
 					AppContext.ActiveDocument.GetGridForm().GetSpread().SuspendLayout()

@@ -70,7 +70,7 @@ Namespace Reporting
                     S.Labels.T = S.Labels.Y & StringTable.GetString(567973) & S.Labels.X
                     S.OutMsg = StringTable.GetString(906402)
                     ' The X axis takes the data type of the response variable.
-                    S.Labels.XVarDataType = CellWriter.gVarNo(_model.Mdl.Vars(_model.YPos).Var.VarNo)
+                    S.Labels.XVarDataType = CellWriter.GetDataType(_model.Mdl.Vars(_model.YPos).Var.VarNo)
 
                 Case 5
                     S.NumRows = _model.Nobs
@@ -85,7 +85,7 @@ Namespace Reporting
                     ' stays Number.
                     If _model.Mdl.df(i + _model.Mdl.Intercept).NumVars = 1 Then
                         If _model.Mdl.Vars(_model.Mdl.df(i + _model.Mdl.Intercept).VarId(1)).Fixed <> 2 Then
-                            S.Labels.XVarDataType = CellWriter.gVarNo(_model.Mdl.Vars(_model.Mdl.df(i + _model.Mdl.Intercept).VarId(1)).Var.VarNo)
+                            S.Labels.XVarDataType = CellWriter.GetDataType(_model.Mdl.Vars(_model.Mdl.df(i + _model.Mdl.Intercept).VarId(1)).Var.VarNo)
                         End If
                     End If
 
@@ -99,7 +99,7 @@ Namespace Reporting
                     S.OutMsg = StringTable.GetString(952457)
                     If _model.Mdl.df(i + _model.Mdl.Intercept).NumVars = 1 Then
                         If _model.Mdl.Vars(_model.Mdl.df(i + _model.Mdl.Intercept).VarId(1)).Fixed <> 2 Then
-                            S.Labels.XVarDataType = CellWriter.gVarNo(_model.Mdl.Vars(_model.Mdl.df(i + _model.Mdl.Intercept).VarId(1)).Var.VarNo)
+                            S.Labels.XVarDataType = CellWriter.GetDataType(_model.Mdl.Vars(_model.Mdl.df(i + _model.Mdl.Intercept).VarId(1)).Var.VarNo)
                         End If
                     End If
 
@@ -113,7 +113,7 @@ Namespace Reporting
                     S.OutMsg = StringTable.GetString(1166181)
                     If _model.Mdl.df(i + _model.Mdl.Intercept).NumVars = 1 Then
                         If _model.Mdl.Vars(_model.Mdl.df(i + _model.Mdl.Intercept).VarId(1)).Fixed <> 2 Then
-                            S.Labels.XVarDataType = CellWriter.gVarNo(_model.Mdl.Vars(_model.Mdl.df(i + _model.Mdl.Intercept).VarId(1)).Var.VarNo)
+                            S.Labels.XVarDataType = CellWriter.GetDataType(_model.Mdl.Vars(_model.Mdl.df(i + _model.Mdl.Intercept).VarId(1)).Var.VarNo)
                         End If
                     End If
 
@@ -127,12 +127,12 @@ Namespace Reporting
                     S.OutMsg = StringTable.GetString(952324)
                     If _model.Mdl.df(i + _model.Mdl.Intercept).NumVars = 1 Then
                         If _model.Mdl.Vars(_model.Mdl.df(i + _model.Mdl.Intercept).VarId(1)).Fixed <> 2 Then
-                            S.Labels.XVarDataType = CellWriter.gVarNo(_model.Mdl.Vars(_model.Mdl.df(i + _model.Mdl.Intercept).VarId(1)).Var.VarNo)
+                            S.Labels.XVarDataType = CellWriter.GetDataType(_model.Mdl.Vars(_model.Mdl.df(i + _model.Mdl.Intercept).VarId(1)).Var.VarNo)
                         End If
                     End If
                     ' Only the plain scatter plot also takes the response variable's data type for
                     ' Y.
-                    S.Labels.YVarDataType = CellWriter.gVarNo(_model.Mdl.Vars(_model.YPos).Var.VarNo)
+                    S.Labels.YVarDataType = CellWriter.GetDataType(_model.Mdl.Vars(_model.YPos).Var.VarNo)
             End Select
             'variables specific to the TItle and X, Y labels.
 

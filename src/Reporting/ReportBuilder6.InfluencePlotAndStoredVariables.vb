@@ -61,7 +61,7 @@ Partial Friend NotInheritable Class ReportBuilder6
 					.Labels.Y = StringTable.GetString(567891) & .Labels.YVar
 					.Labels.T = .Labels.Y & StringTable.GetString(567973) & .Labels.X
 					.OutMsg = StringTable.GetString(906402)
-					.Labels.XVarDataType = CellWriter.GetVariableCode(_regressionModel.Mdl.Vars(_regressionModel.YPos).Var.VarNo)
+					.Labels.XVarDataType = CellWriter.GetDataType(_regressionModel.Mdl.Vars(_regressionModel.YPos).Var.VarNo)
 				Case 5 'Preserve Y vs one of the Xd
 					.NumRows = _regressionModel.Nobs
 					.Labels.XVar = _regressionModel.Mdl.XLab(variableIndex)
@@ -75,7 +75,7 @@ Partial Friend NotInheritable Class ReportBuilder6
 					' is not 2. Otherwise the X axis stays numeric.
 					If _regressionModel.Mdl.df(variableIndex + _regressionModel.Mdl.Intercept).NumVars = 1 Then
 						If _regressionModel.Mdl.Vars(_regressionModel.Mdl.df(variableIndex + _regressionModel.Mdl.Intercept).VarId(1)).Fixed <> 2 Then
-							.Labels.XVarDataType = CellWriter.GetVariableCode(_regressionModel.Mdl.Vars(_regressionModel.Mdl.df(variableIndex + _regressionModel.Mdl.Intercept).VarId(1)).Var.VarNo)
+							.Labels.XVarDataType = CellWriter.GetDataType(_regressionModel.Mdl.Vars(_regressionModel.Mdl.df(variableIndex + _regressionModel.Mdl.Intercept).VarId(1)).Var.VarNo)
 						End If
 					End If
 				Case 6 'Residual vs Xd
@@ -88,7 +88,7 @@ Partial Friend NotInheritable Class ReportBuilder6
 					.OutMsg = StringTable.GetString(952457)
 					If _regressionModel.Mdl.df(variableIndex + _regressionModel.Mdl.Intercept).NumVars = 1 Then
 						If _regressionModel.Mdl.Vars(_regressionModel.Mdl.df(variableIndex + _regressionModel.Mdl.Intercept).VarId(1)).Fixed <> 2 Then
-							.Labels.XVarDataType = CellWriter.GetVariableCode(_regressionModel.Mdl.Vars(_regressionModel.Mdl.df(variableIndex + _regressionModel.Mdl.Intercept).VarId(1)).Var.VarNo)
+							.Labels.XVarDataType = CellWriter.GetDataType(_regressionModel.Mdl.Vars(_regressionModel.Mdl.df(variableIndex + _regressionModel.Mdl.Intercept).VarId(1)).Var.VarNo)
 						End If
 					End If
 				Case 7 'Stud Resid vs Xd
@@ -101,7 +101,7 @@ Partial Friend NotInheritable Class ReportBuilder6
 					.OutMsg = StringTable.GetString(1166181)
 					If _regressionModel.Mdl.df(variableIndex + _regressionModel.Mdl.Intercept).NumVars = 1 Then
 						If _regressionModel.Mdl.Vars(_regressionModel.Mdl.df(variableIndex + _regressionModel.Mdl.Intercept).VarId(1)).Fixed <> 2 Then
-							.Labels.XVarDataType = CellWriter.GetVariableCode(_regressionModel.Mdl.Vars(_regressionModel.Mdl.df(variableIndex + _regressionModel.Mdl.Intercept).VarId(1)).Var.VarNo)
+							.Labels.XVarDataType = CellWriter.GetDataType(_regressionModel.Mdl.Vars(_regressionModel.Mdl.df(variableIndex + _regressionModel.Mdl.Intercept).VarId(1)).Var.VarNo)
 						End If
 					End If
 				Case 8 'Variable vs Xd
@@ -114,10 +114,10 @@ Partial Friend NotInheritable Class ReportBuilder6
 					.OutMsg = StringTable.GetString(952324)
 					If _regressionModel.Mdl.df(variableIndex + _regressionModel.Mdl.Intercept).NumVars = 1 Then
 						If _regressionModel.Mdl.Vars(_regressionModel.Mdl.df(variableIndex + _regressionModel.Mdl.Intercept).VarId(1)).Fixed <> 2 Then
-							.Labels.XVarDataType = CellWriter.GetVariableCode(_regressionModel.Mdl.Vars(_regressionModel.Mdl.df(variableIndex + _regressionModel.Mdl.Intercept).VarId(1)).Var.VarNo)
+							.Labels.XVarDataType = CellWriter.GetDataType(_regressionModel.Mdl.Vars(_regressionModel.Mdl.df(variableIndex + _regressionModel.Mdl.Intercept).VarId(1)).Var.VarNo)
 						End If
 					End If
-					.Labels.YVarDataType = CellWriter.GetVariableCode(_regressionModel.Mdl.Vars(_regressionModel.YPos).Var.VarNo)
+					.Labels.YVarDataType = CellWriter.GetDataType(_regressionModel.Mdl.Vars(_regressionModel.YPos).Var.VarNo)
 			End Select
 			pointCount = 0
 			' Points are filled from index 1, and each row adds at most one point. So pointCount

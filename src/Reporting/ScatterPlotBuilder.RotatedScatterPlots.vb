@@ -51,8 +51,8 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
 
             .Labels.G = StringTable.GetString(968210)
             .OutMsg = .Labels.T
-            .Labels.XVarDataType = CellWriter.XvDataType(_factors(1).Var.VarNo)
-            .Labels.YVarDataType = CellWriter.XvDataType(_factors(2).Var.VarNo)
+            .Labels.XVarDataType = CellWriter.GetDataType(_factors(1).Var.VarNo)
+            .Labels.YVarDataType = CellWriter.GetDataType(_factors(2).Var.VarNo)
 
             With GridCells(64)
                 SPInParms.PlotSubType = .PlotSubType

@@ -333,7 +333,7 @@ Partial Friend NotInheritable Class XbarChartBuilder4
         End If
 
         If QcParams.PointLabelVar > 0 Then
-            CellWriter.LoadColumnFormat(ImportModels.ChartColumnCodes.FormatDefinition, QcParams.PointLabelVar, VariableInfo)
+            CellWriter.GetVarInfo(ImportModels.ChartColumnCodes.FormatDefinition, QcParams.PointLabelVar, VariableInfo)
             ' The point label always sits at column NumVars + 2, whether or not a label variable
             ' took NumVars + 1. With two chart variables it is column 4.
             BinCount = QcParams.NumVars + 2
@@ -367,7 +367,7 @@ Partial Friend NotInheritable Class XbarChartBuilder4
         ProgressReporter.DoEvents()
 
         If QcParams.LabelVar > 0 Then
-            CellWriter.LoadColumnFormat(ImportModels.ChartColumnCodes.FormatDefinition, QcParams.LabelVar, VariableInfo)
+            CellWriter.GetVarInfo(ImportModels.ChartColumnCodes.FormatDefinition, QcParams.LabelVar, VariableInfo)
             ' Label columns are always treated as text, whatever the variable's own type.
             Values(Span).InternalType = FENBEFEN.Enums._InternalType.Text
             If Len(VariableInfo.Format) > 0 Then
@@ -377,7 +377,7 @@ Partial Friend NotInheritable Class XbarChartBuilder4
         End If
 
         If QcParams.PointLabelVar > 0 Then
-            CellWriter.LoadColumnFormat(ImportModels.ChartColumnCodes.FormatDefinition, QcParams.PointLabelVar, VariableInfo)
+            CellWriter.GetVarInfo(ImportModels.ChartColumnCodes.FormatDefinition, QcParams.PointLabelVar, VariableInfo)
             Values(Index).InternalType = FENBEFEN.Enums._InternalType.Text
             If Len(VariableInfo.Format) > 0 Then
                 Values(Index).Format = VariableInfo.Format
