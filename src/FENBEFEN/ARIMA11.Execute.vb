@@ -107,7 +107,7 @@ Partial Public NotInheritable Class ARIMA11
         ReDim ModelValues(VariableCount)
         ModelValues(1) = Factors(1).Var
 
-        ParameterIndex = Reporting.CellWriter.GetParameterIndex()
+        ParameterIndex = Reporting.CellWriter.GetCount()
         SampleSize = Reporting.CellWriter.CountObservations(VariableNumber, ParameterIndex)
 
         DefaultIndex = CInt(DataRows(50).ParagraphValues(0))

@@ -281,7 +281,7 @@ Partial Public NotInheritable Class GeoRegCode
         End If
 
         ' A result below 2 stops the run with a message about filters.
-        _iterationLimit = Reporting.CellWriter.GetModel()
+        _iterationLimit = Reporting.CellWriter.GetCount()
         If _iterationLimit < 2 Then
             GeoRegSum.FormError = "Check filters."
             GoTo Combine6

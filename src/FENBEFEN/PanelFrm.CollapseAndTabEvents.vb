@@ -412,19 +412,19 @@ Partial Public NotInheritable Class PanelFrm
 						CleanFile = 0
 						' Each dialog starts from the stored value. The textbox changes only when
 						' the dialog returns OK; cancelling leaves it as it was.
-						Dim ListFileCheck As DialogResult = CellWriter.FileListCheck(ResponseFile, CleanFile, DataTypes._FileList.RENLEVO_8)
+						Dim ListFileCheck As DialogResult = CellWriter.FileListSelect(ResponseFile, CleanFile, DataTypes._FileList.RENLEVO_8)
 						If ListFileCheck <> Windows.Forms.DialogResult.OK Then Exit Sub
 						Me.Textbox1(Index).Text = ResponseFile
 					Case 3
 						ResponseFile = CStr(ControlDefs(3).ParagraphValues(0))
 						CleanFile = 0
-						Dim ListFileCheck As DialogResult = CellWriter.FileListCheck(ResponseFile, CleanFile, DataTypes._FileList.RENLEVO_8)
+						Dim ListFileCheck As DialogResult = CellWriter.FileListSelect(ResponseFile, CleanFile, DataTypes._FileList.RENLEVO_8)
 						If ListFileCheck <> Windows.Forms.DialogResult.OK Then Exit Sub
 						Me.Textbox1(Index).Text = ResponseFile
 					Case 5
 						ResponseFile = CStr(ControlDefs(5).ParagraphValues(0))
 						CleanFile = 0
-						' Index 5 uses FileListSelect, while indexes 1 and 3 use FileListCheck.
+						' Index 5 uses FileListSelect, while indexes 1 and 3 use FileListSelect.
 						Dim ListFileCheck As DialogResult = CellWriter.FileListSelect(ResponseFile, CleanFile, DataTypes._FileList.RENLEVO_8)
 						If ListFileCheck <> Windows.Forms.DialogResult.OK Then Exit Sub
 						Me.Textbox1(Index).Text = ResponseFile

@@ -199,7 +199,7 @@ Partial Public NotInheritable Class ReferenceIntervals
         _tableWidth = CInt(_cellTypes(18).ParagraphValues(0))
         _marginBottom = CInt(_cellTypes(19).ParagraphValues(0))
 
-        _pointSpec.MacroCount = CellWriter.CheckForMacroCnt()
+        _pointSpec.MacroCount = CellWriter.GetCount()
         ' The procedure exits before the notes and report are reset, so nothing is written. The
         ' cursor is restored here because Exit Sub skips Exit_Routine.
         If _pointSpec.MacroCount <= 0 Then

@@ -73,7 +73,7 @@ Namespace Reporting
                                                 CellWriter.WriteCategory(Data.ReportData.Cat(0).C(.PredGroup), TrialCount, Data.Store.SV(Width).FCol)
                                             Else
                                                 Dim emptyText As String = ""
-                                                CellWriter.WriteEmptyText(emptyText, TrialCount, Data.Store.SV(Width).FCol)
+                                                CellWriter.WriteText(emptyText, TrialCount, Data.Store.SV(Width).FCol)
                                             End If
                                         Case 3
                                             For FirstIndex = 1 To Data.Store.SV(Width).NCols

@@ -323,8 +323,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 		' Level 1 is read from cell 56 and level 2 from cell 57.
 		ReDim Lengths(Repeat)
 		ReDim CellGrid(Repeat, 1)
-		Call CellWriter.ReadLevels(1, ColumnSpecs(56).Values(0), Lengths, CellGrid)
-		Call CellWriter.ReadLevels(2, ColumnSpecs(57).Values(0), Lengths, CellGrid)
+		Call CellWriter.ParseColumnList(1, ColumnSpecs(56).Values(0), Lengths, CellGrid)
+		Call CellWriter.ParseColumnList(2, ColumnSpecs(57).Values(0), Lengths, CellGrid)
 		ProgressReporter.DoEvents()
 
 		Batches = SpecParser.ReadFirstValue(0, ColumnSpecs(56).Values(0))

@@ -18,23 +18,7 @@ Partial Module CellWriter
         Return GetCount()
     End Function
 
-    Function GetModel() As Integer
-        Return GetCount()
-    End Function
-
     Function GetRecordCount() As Integer
-        Return GetCount()
-    End Function
-
-    Function GetParameterIndex() As Integer
-        Return GetCount()
-    End Function
-
-    Function GetSheetIndex() As Integer
-        Return GetCount()
-    End Function
-
-    Function CheckForMacroCnt() As Integer
         Return GetCount()
     End Function
 
@@ -90,18 +74,6 @@ Partial Module CellWriter
         PutCell(text, row, column)
     End Sub
 
-    Sub ConvertEtc(ByVal text As String, ByVal row As Integer, ByVal column As Integer)
-        PutCell(text, row, column)
-    End Sub
-
-    Sub RsetCell(ByVal text As String, ByVal row As Integer, ByVal column As Integer)
-        PutCell(text, row, column)
-    End Sub
-
-    Sub WriteEmptyText(ByVal text As String, ByVal row As Integer, ByVal column As Integer)
-        PutCell(text, row, column)
-    End Sub
-
     Sub WriteText(ByVal text As String, ByVal row As Integer, ByVal column As Integer)
         PutCell(text, row, column)
     End Sub
@@ -140,75 +112,11 @@ Partial Module CellWriter
         Next
     End Sub
 
-    Sub ParseGroupList(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
-    Sub ReadLevels(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
     Sub ParseIndexList(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
         ParseColumnList(item, spec, counts, columns)
     End Sub
 
-    Sub AddInteger(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
-    Sub SetBreakVar(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
-    Sub ParseOptions(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
-    Sub ParseCellList(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
-    Sub ParseCounter(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
-    Sub ReadCodeList(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
-    Sub ReadGroupRanges(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
-    Sub ReadRowGroups(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
-    Sub LoadFactorOrder(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
     Sub ReadColumnRange(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
-    Sub ReadTimePeriods(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
-    Sub ReadHierarchy(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
-    Sub ReadRowCodes(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
-    Sub ParseRowList(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
-    Sub ReadRowValues(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
         ParseColumnList(item, spec, counts, columns)
     End Sub
 
@@ -311,10 +219,6 @@ Partial Module CellWriter
         ShowStatus(text, isError, refresh)
     End Sub
 
-    Sub WriteLog(ByVal text As String, ByVal isError As Boolean, ByVal refresh As Boolean)
-        ShowStatus(text, isError, refresh)
-    End Sub
-
     Sub ShowProgress(ByVal text As String, ByVal isError As Boolean, ByVal refresh As Boolean)
         ShowStatus(text, isError, refresh)
     End Sub
@@ -324,10 +228,6 @@ Partial Module CellWriter
     End Sub
 
     Sub ShowMessage(ByVal text As String, ByVal isError As Boolean, ByVal refresh As Boolean)
-        ShowStatus(text, isError, refresh)
-    End Sub
-
-    Sub RunEditCommand(ByVal text As String, ByVal isError As Boolean, ByVal refresh As Boolean)
         ShowStatus(text, isError, refresh)
     End Sub
 
@@ -391,10 +291,6 @@ Partial Module CellWriter
         End Using
     End Function
 
-    Function FileListCheck(ByRef fileName As String, ByRef clean As Integer, ByVal kind As DataTypes._FileList) As DialogResult
-        Return FileListSelect(fileName, clean, kind)
-    End Function
-
     '---------------------------------------------------------------- the import preview's column tags
 
     ''' <summary>Splits a preview column's tag, "import flag, separator, data kind code".</summary>
@@ -411,10 +307,6 @@ Partial Module CellWriter
     End Function
 
     Function IsImportColumn(ByVal tag As String) As Boolean
-        Return IsIncluded(tag)
-    End Function
-
-    Function DataTypeCodeExists(ByVal tag As String) As Boolean
         Return IsIncluded(tag)
     End Function
 

@@ -359,8 +359,8 @@ Partial Friend NotInheritable Class ChartBuilder2
         Mark = 2
         ReDim Choices(Mark)
         ReDim Indices(Mark, 1)
-        CellWriter.ReadRowValues(1, Records(56).stvalue(0), Choices, Indices)
-        CellWriter.ReadRowValues(2, Records(57).stvalue(0), Choices, Indices)
+        CellWriter.ParseColumnList(1, Records(56).stvalue(0), Choices, Indices)
+        CellWriter.ParseColumnList(2, Records(57).stvalue(0), Choices, Indices)
         ProgressReporter.DoEvents()
         Generation = SpecParser.ReadFirstValue(0, Records(56).stvalue(0))
         Revision = SpecParser.ReadFirstValue(0, Records(57).stvalue(0))

@@ -272,7 +272,7 @@ Namespace Reporting
             CursorIndex = 1
             PointIndexes = New Integer(CursorIndex) {}
             GridCounts = New Integer(CursorIndex, 1) {}
-            CellWriter.ReadRowCodes(1, SeriesSettings(72).ParagraphValues(0), PointIndexes, GridCounts)
+            CellWriter.ParseColumnList(1, SeriesSettings(72).ParagraphValues(0), PointIndexes, GridCounts)
             PenWidth = SpecParser.ReadFirstValue(0, SeriesSettings(72).ParagraphValues(0))
             FontSize = 0
             ' FontSize becomes 1 as soon as any row-code group has a positive count. Both loops

@@ -380,8 +380,8 @@ Namespace Reporting
             ReDim StatusCodes(SelectedRow)
             ReDim PlotGridIndices(SelectedRow, 1)
 
-            CellWriter.ReadRowGroups(1, ResultItems(56).Values(0), StatusCodes, PlotGridIndices)
-            CellWriter.ReadRowGroups(2, ResultItems(57).Values(0), StatusCodes, PlotGridIndices)
+            CellWriter.ParseColumnList(1, ResultItems(56).Values(0), StatusCodes, PlotGridIndices)
+            CellWriter.ParseColumnList(2, ResultItems(57).Values(0), StatusCodes, PlotGridIndices)
             ProgressReporter.DoEvents()
             MatrixOrder = SpecParser.ReadFirstValue(0, ResultItems(56).Values(0))
             ZoneCount = SpecParser.ReadFirstValue(0, ResultItems(57).Values(0))

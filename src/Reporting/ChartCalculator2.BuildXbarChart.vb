@@ -318,7 +318,7 @@ Partial Friend NotInheritable Class ChartCalculator2
         ' Offsets(1) gets the number of entries parsed from cell 72 and Matrix the entries.
         ' HasNotes becomes 1 as soon as any entry is positive, and is later passed to
         ' ReserveSectionSlots.
-        Call CellWriter.ParseRowList(1, Cells(72).ParagraphValues(0), Offsets, Matrix)
+        Call CellWriter.ParseColumnList(1, Cells(72).ParagraphValues(0), Offsets, Matrix)
         Me.RunCount = SpecParser.ReadFirstValue(0, Cells(72).ParagraphValues(0)) '(IN COMMON)
         HasNotes = 0
         For LevelCount = 1 To IterationCount

@@ -338,8 +338,8 @@ Partial Friend NotInheritable Class ChartLimitCalculator
             _optionTotal = 2
             ReDim _optionLimits(_optionTotal)
             ReDim _plotCells(_optionTotal, 1)
-            Call CellWriter.ReadCodeList(1, _cellTypes(56).Values(0), _optionLimits, _plotCells)
-            Call CellWriter.ReadCodeList(2, _cellTypes(57).Values(0), _optionLimits, _plotCells)
+            Call CellWriter.ParseColumnList(1, _cellTypes(56).Values(0), _optionLimits, _plotCells)
+            Call CellWriter.ParseColumnList(2, _cellTypes(57).Values(0), _optionLimits, _plotCells)
             ProgressReporter.DoEvents()
 
             _transformSize = SpecParser.ReadFirstValue(0, _cellTypes(56).Values(0))

@@ -407,8 +407,8 @@ Namespace Reporting
             ReDim _cellIndices(_wrapWidth)
             ReDim _gridIndices(_wrapWidth, 1)
 
-            CellWriter.SetBreakVar(1, _annotations(56).ParagraphValues(0), _cellIndices, _gridIndices)
-            CellWriter.SetBreakVar(2, _annotations(57).ParagraphValues(0), _cellIndices, _gridIndices)
+            CellWriter.ParseColumnList(1, _annotations(56).ParagraphValues(0), _cellIndices, _gridIndices)
+            CellWriter.ParseColumnList(2, _annotations(57).ParagraphValues(0), _cellIndices, _gridIndices)
             ProgressReporter.DoEvents()
             _loadStepCount = SpecParser.ReadFirstValue(0, _annotations(56).ParagraphValues(0))
             _solverIterations = SpecParser.ReadFirstValue(0, _annotations(57).ParagraphValues(0))

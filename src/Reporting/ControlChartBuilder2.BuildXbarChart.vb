@@ -322,8 +322,8 @@ Partial Friend NotInheritable Class ControlChartBuilder2
         Total = 2
         ReDim Groups(Total)
         ReDim IndexGrid(Total, 1)
-        CellWriter.ParseGroupList(1, Items(56).Values(0), Groups, IndexGrid)
-        CellWriter.ParseGroupList(2, Items(57).Values(0), Groups, IndexGrid)
+        CellWriter.ParseColumnList(1, Items(56).Values(0), Groups, IndexGrid)
+        CellWriter.ParseColumnList(2, Items(57).Values(0), Groups, IndexGrid)
         ProgressReporter.DoEvents()
         Revision = SpecParser.ReadFirstValue(0, Items(56).Values(0))
         [Variant] = SpecParser.ReadFirstValue(0, Items(57).Values(0))

@@ -372,8 +372,8 @@ Partial Friend NotInheritable Class ControlChartCalculator2
         ' tables.
         ReDim _groupIndices(_sortKey)
         ReDim _scatterIndexTable(_sortKey, 1)
-        CellWriter.ReadTimePeriods(1, _chartFields(56).Values(0), _groupIndices, _scatterIndexTable)
-        CellWriter.ReadTimePeriods(2, _chartFields(57).Values(0), _groupIndices, _scatterIndexTable)
+        CellWriter.ParseColumnList(1, _chartFields(56).Values(0), _groupIndices, _scatterIndexTable)
+        CellWriter.ParseColumnList(2, _chartFields(57).Values(0), _groupIndices, _scatterIndexTable)
         ProgressReporter.DoEvents()
 
         'Set up the time period start and end

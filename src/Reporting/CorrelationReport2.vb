@@ -199,8 +199,8 @@ Friend NotInheritable Class CorrelationReport2
         ReDim groupCounts(groupCount)
         ReDim groupRanges(groupCount, 1)
 
-        CellWriter.ReadGroupRanges(1, controls(9).ParagraphValues(0), groupCounts, groupRanges)
-        CellWriter.ReadGroupRanges(2, controls(10).ParagraphValues(0), groupCounts, groupRanges)
+        CellWriter.ParseColumnList(1, controls(9).ParagraphValues(0), groupCounts, groupRanges)
+        CellWriter.ParseColumnList(2, controls(10).ParagraphValues(0), groupCounts, groupRanges)
         rowCount = CellWriter.GetCount()
         firstRow = 1
         lastRow = rowCount

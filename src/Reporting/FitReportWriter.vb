@@ -289,7 +289,7 @@ Partial Friend NotInheritable Class FitReportWriter
         d.Vt(1).VarNo = d.XVar
         d.Vt(2).VarNo = d.YVar
 
-        Dim Si As Integer = CellWriter.GetSheetIndex()
+        Dim Si As Integer = CellWriter.GetCount()
         ' MinObs starts from the Y count and ends as the larger of the X and Y counts.
         Dim MinObs As Integer = CellWriter.CountObservations(d.YVar, Si)
 

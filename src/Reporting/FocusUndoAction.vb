@@ -87,7 +87,7 @@ Friend NotInheritable Class FocusUndoAction
             If Me._isDataSheet = True Then
 
                 AppContext.ActiveDocument.GetCurrent().IsUndoing = True
-                CellWriter.RunEditCommand(StringTable.GetString(1367923), True, True)
+                CellWriter.ShowStatus(StringTable.GetString(1367923), True, True)
 
                 AppContext.ActiveDocument.GetCurrent().GetSpreadControl().SuspendLayout()
 

@@ -226,13 +226,13 @@ Partial Friend NotInheritable Class ImportForm
             ImportData()
 
             If HasError = False Then
-                CellWriter.WriteLog(_progressText & StringTable.GetString(476427), False, True)
+                CellWriter.ShowStatus(_progressText & StringTable.GetString(476427), False, True)
             Else
-                CellWriter.WriteLog(_progressText & StringTable.GetString(340974), False, True)
+                CellWriter.ShowStatus(_progressText & StringTable.GetString(340974), False, True)
             End If
 
         Catch ex As Exception
-            CellWriter.WriteLog(_progressText & StringTable.GetString(340974), False, True)
+            CellWriter.ShowStatus(_progressText & StringTable.GetString(340974), False, True)
             HasError = True
         End Try
 

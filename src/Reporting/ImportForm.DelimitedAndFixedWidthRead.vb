@@ -84,7 +84,7 @@ Partial Friend NotInheritable Class ImportForm
                     For ibit = 1 To _varCount
                         If SourceFile.ImportVar.Contains(ibit) Then
                             idx = Array.IndexOf(SourceFile.ImportVar, ibit)
-                            CellWriter.ConvertEtc(field(ibit), total, idx)
+                            CellWriter.WriteText(field(ibit), total, idx)
                         End If
                     Next ibit
                 Loop Until _reader.EndOfFile()

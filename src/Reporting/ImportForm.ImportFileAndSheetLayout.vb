@@ -267,7 +267,7 @@ Partial Friend NotInheritable Class ImportForm
     Private Sub ApplyColumnImportState(ByVal i As Integer, ByVal s As String, ByVal bFirstTime As Boolean)
         Dim bImport As Boolean
         Dim ct As FENBEFEN.Enums._DataType
-        bImport = CellWriter.DataTypeCodeExists(s)
+        bImport = CellWriter.IsIncluded(s)
         ct = CellWriter.GetDataTypeCode(s)
         ApplyColumnImportState(i, bImport, ct, bFirstTime)
     End Sub

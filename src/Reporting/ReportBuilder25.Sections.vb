@@ -189,7 +189,7 @@ Partial Friend NotInheritable Class ReportBuilder25
                 ' Either limit equal to -1.7E+308 leaves the ratio cell blank instead of dividing
                 ' by it.
                 If (_minDeviation = -1.7E+308) Or (_maxDeviation = -1.7E+308) Or (_minDeviation + _maxDeviation = 0) Then
-                    CellWriter.RsetCell("", Math.Abs(_settings.RowList(_sectionIndex)), _iterationLimit)
+                    CellWriter.WriteText("", Math.Abs(_settings.RowList(_sectionIndex)), _iterationLimit)
                 Else
                     ' Ratio is upper over the sum, e.g. lower 2 and upper 6 give 6 / 8 = 0.75.
                     CellWriter.AddWeighted(_maxDeviation / (_minDeviation + _maxDeviation), Math.Abs(_settings.RowList(_sectionIndex)), _iterationLimit)

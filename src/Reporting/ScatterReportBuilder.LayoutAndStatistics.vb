@@ -156,7 +156,7 @@ Partial Friend NotInheritable Class ScatterReportBuilder
                 ' Either limit equal to -1.7E+308 leaves the ratio cell blank instead of dividing
                 ' by it.
                 If (LowerLimit = -1.7E+308) Or (UpperLimit = -1.7E+308) Or (LowerLimit + UpperLimit = 0) Then
-                    CellWriter.RsetCell("", Math.Abs(ChartDataSource.RowList(SectionIndex)), LastColumn)
+                    CellWriter.WriteText("", Math.Abs(ChartDataSource.RowList(SectionIndex)), LastColumn)
                 Else
                     ' Ratio is upper over the sum, e.g. lower 2 and upper 6 give 6 / 8 = 0.75.
                     CellWriter.AddWeighted(UpperLimit / (LowerLimit + UpperLimit), Math.Abs(ChartDataSource.RowList(SectionIndex)), LastColumn)

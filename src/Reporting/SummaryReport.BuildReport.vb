@@ -122,8 +122,8 @@ Namespace Reporting
             ReDim _sectionIndexes(Saturation)
             ReDim _sectionMarks(Saturation, 1)
 
-            CellWriter.AddInteger(1, Bands(182).Values(0), _sectionIndexes, _sectionMarks)
-            CellWriter.AddInteger(2, Bands(183).Values(0), _sectionIndexes, _sectionMarks)
+            CellWriter.ParseColumnList(1, Bands(182).Values(0), _sectionIndexes, _sectionMarks)
+            CellWriter.ParseColumnList(2, Bands(183).Values(0), _sectionIndexes, _sectionMarks)
 
             ' Hue becomes -1 when any section list long enough to reach Generation has a positive
             ' mark there. It is later passed to ReserveSectionSlots.

@@ -208,8 +208,8 @@ Partial Friend NotInheritable Class TwoStageRegression
       ReDim _rowKeys(_nonMissingCount)
       ReDim _crossTab(_nonMissingCount, 1)
 
-      Call CellWriter.ParseOptions(1, _plotSpecs(182).ParagraphValues(0), _rowKeys, _crossTab)
-      Call CellWriter.ParseOptions(2, _plotSpecs(183).ParagraphValues(0), _rowKeys, _crossTab)
+      Call CellWriter.ParseColumnList(1, _plotSpecs(182).ParagraphValues(0), _rowKeys, _crossTab)
+      Call CellWriter.ParseColumnList(2, _plotSpecs(183).ParagraphValues(0), _rowKeys, _crossTab)
       _groupCount = 0
       ' _groupCount becomes -1 if any parsed option row at or beyond the response count has a
       ' nonzero entry.

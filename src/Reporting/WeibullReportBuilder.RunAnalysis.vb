@@ -366,10 +366,10 @@ Partial Friend NotInheritable Class WeibullReportBuilder
         ' 26 counters come from specs 182 to 193 for counters 1 to 12 and from specs 226 to 239
         ' for counters 13 to 26.
         For _rowIndex2 = 1 To 12
-            CellWriter.ParseCounter(_rowIndex2, _plotSpecs(181 + _rowIndex2).Values(0), _counters, _decimalPlaces)
+            CellWriter.ParseColumnList(_rowIndex2, _plotSpecs(181 + _rowIndex2).Values(0), _counters, _decimalPlaces)
         Next
         For _rowIndex2 = 13 To 26
-            CellWriter.ParseCounter(_rowIndex2, _plotSpecs(213 + _rowIndex2).Values(0), _counters, _decimalPlaces)
+            CellWriter.ParseColumnList(_rowIndex2, _plotSpecs(213 + _rowIndex2).Values(0), _counters, _decimalPlaces)
         Next
         ' Each counter range becomes a single section switch that is nonzero when that range holds
         ' any selection.

@@ -364,8 +364,8 @@ Partial Friend NotInheritable Class XbarChartBuilder
         If _chartParams.InputType = 1 Then CellWriter.ReadVariables(_annotationItems(1).ParagraphValues(0), 0, 0, _chartParams.NumVars, _factorsO) : If _chartParams.NumVars < 1 Then _errorMessage = _noteTexts(37) : GoTo ProcErr ' need at least one response variable for calculations
         ' get the model for getting the ordered levels and orders vector to order the groups
         _maxRows = 2 : ReDim _cellIndices(_maxRows), _labelGrid(_maxRows, 1)
-        CellWriter.LoadFactorOrder(1, _annotationItems(56).ParagraphValues(0), _cellIndices, _labelGrid)
-        CellWriter.LoadFactorOrder(2, _annotationItems(57).ParagraphValues(0), _cellIndices, _labelGrid)
+        CellWriter.ParseColumnList(1, _annotationItems(56).ParagraphValues(0), _cellIndices, _labelGrid)
+        CellWriter.ParseColumnList(2, _annotationItems(57).ParagraphValues(0), _cellIndices, _labelGrid)
         Call ProgressReporter.DoEvents()
         _dofCount = SpecParser.ReadFirstValue(0, _annotationItems(56).ParagraphValues(0))
         _seedValue = SpecParser.ReadFirstValue(0, _annotationItems(57).ParagraphValues(0))

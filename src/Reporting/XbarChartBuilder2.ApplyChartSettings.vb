@@ -329,8 +329,8 @@ Namespace Reporting
             _limitCount = 2
             ReDim _rankList(_limitCount)
             ReDim _plotCellIndex(_limitCount, 1)
-            CellWriter.ParseCellList(1, ChartRecords(56).value(0), _rankList, _plotCellIndex)
-            CellWriter.ParseCellList(2, ChartRecords(57).value(0), _rankList, _plotCellIndex)
+            CellWriter.ParseColumnList(1, ChartRecords(56).value(0), _rankList, _plotCellIndex)
+            CellWriter.ParseColumnList(2, ChartRecords(57).value(0), _rankList, _plotCellIndex)
             ProgressReporter.DoEvents()
             _matrixSize = SpecParser.ReadFirstValue(0, ChartRecords(56).value(0))
             _bandCount = SpecParser.ReadFirstValue(0, ChartRecords(57).value(0))

@@ -304,7 +304,7 @@ Partial Friend NotInheritable Class XbarChartBuilder4
         ' FontSize is the group count here, so Lookup and Matrix are sized for a single group.
         ReDim Lookup(FontSize)
         ReDim Matrix(FontSize, 1)
-        CellWriter.ParseGroupList(1, Entries(72).ParagraphValues(0), Lookup, Matrix)
+        CellWriter.ParseColumnList(1, Entries(72).ParagraphValues(0), Lookup, Matrix)
         PageSize = SpecParser.ReadFirstValue(0, Entries(72).ParagraphValues(0))
 
         PageIndex = 0

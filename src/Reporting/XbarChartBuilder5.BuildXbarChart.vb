@@ -282,7 +282,7 @@ Partial NotInheritable Class XbarChartBuilder5
         ReDim _matrixIndices(_dimensionFour, 1)
 
         'Get variables in Hierarchy control
-        CellWriter.ReadHierarchy(1, _entryArray(72).Values(0), _orderArray, _matrixIndices)
+        CellWriter.ParseColumnList(1, _entryArray(72).Values(0), _orderArray, _matrixIndices)
         _dimensionThree = SpecParser.ReadFirstValue(0, _entryArray(72).Values(0))
 
         ' _dimensionTwo becomes 1 as soon as any hierarchy entry is above zero. The inner Exit For
