@@ -227,9 +227,9 @@ Partial Public NotInheritable Class GeoRegCode
             GeoRegSum.TPos = 0
         End If
 
-        Call Reporting.CellWriter.CheckFactor(GeoRegSum.Model.Vars(GeoRegSum.YPos))
+        Call Reporting.CellWriter.PrepareFactor(GeoRegSum.Model.Vars(GeoRegSum.YPos))
         For TC = 1 To GeoRegSum.NumCXVars
-            Call Reporting.CellWriter.CheckFactor(GeoRegSum.Model.Vars(GeoRegSum.NumNXVars + TC))
+            Call Reporting.CellWriter.PrepareFactor(GeoRegSum.Model.Vars(GeoRegSum.NumNXVars + TC))
         Next TC
 
         ReDim GeoRegSum.Model.VLab(0 To GeoRegSum.NumVars)

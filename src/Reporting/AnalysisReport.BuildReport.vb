@@ -208,9 +208,9 @@ Partial Friend NotInheritable Class AnalysisReport
 		Parameters2.ReportData.VLab(0) = StringTable.GetString(387269)
 		' The target and Z variables are reset before the labels and Readings below are built from
 		' Vars.
-		CellWriter.ResetFactor(Parameters2.ReportData.Vars(Parameters2.targetVarIndex))
+		CellWriter.PrepareFactor(Parameters2.ReportData.Vars(Parameters2.targetVarIndex))
 		For ItemIndex = 1 To Parameters2.numZVars
-			CellWriter.ResetFactor(Parameters2.ReportData.Vars(Parameters2.numYVars + ItemIndex))
+			CellWriter.PrepareFactor(Parameters2.ReportData.Vars(Parameters2.numYVars + ItemIndex))
 		Next ItemIndex
 
 		ReDim Readings(Parameters2.totalVars)

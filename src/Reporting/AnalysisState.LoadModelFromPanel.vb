@@ -200,7 +200,7 @@ Partial Friend NotInheritable Class AnalysisState
             _model.Model.Vars(J) = CType(Factors(x3).Clone(), Factors.FactorType)
             _model.Model.Vars(J).Fixed = 2
             _model.Model.Vars(J).Var.InternalType = FENBEFEN.Enums._InternalType.TextOrNumeric
-            CellWriter.LoadFactorStats(_model.Model.Vars(J))
+            CellWriter.PrepareFactor(_model.Model.Vars(J))
         Next
 
         ' Factors is overwritten here, so every parsed factor must already have been cloned into
@@ -241,7 +241,7 @@ Partial Friend NotInheritable Class AnalysisState
             _model.MeanIndex = J
             _model.MeanVarNo = Factors(1).Var.VarNo
             _model.MeanLabel = ColumnWriter.FormatFactor(Factors(1), Level, 0)
-            CellWriter.LoadFactorStats(_model.Model.Vars(J))
+            CellWriter.PrepareFactor(_model.Model.Vars(J))
 
             _model.PaneledMin = Trim(CStr(HeEntries(5).ParagraphValues(0)))
             _model.PaneledMax = Trim(CStr(HeEntries(6).ParagraphValues(0)))

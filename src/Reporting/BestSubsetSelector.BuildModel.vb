@@ -153,9 +153,9 @@ Partial Friend NotInheritable Class BestSubsetSelector
         ' Slot 0 exists only in the labels array and holds a fixed label.
         ReDim Data.ReportData.VLab(Data.NVarD1)
         Data.ReportData.VLab(0) = StringTable.GetString(387269)
-        CellWriter.AllocateLabel(Data.ReportData.Vars(Data.NAllVD1))
+        CellWriter.PrepareFactor(Data.ReportData.Vars(Data.NAllVD1))
         For Width = 1 To Data.NumX2Vars
-            CellWriter.AllocateLabel(Data.ReportData.Vars(Data.NXVars + Width))
+            CellWriter.PrepareFactor(Data.ReportData.Vars(Data.NXVars + Width))
         Next Width
         ReDim Values(Data.NVarD1)
         IterationLimit = 0

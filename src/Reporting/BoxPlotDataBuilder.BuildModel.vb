@@ -57,7 +57,7 @@ Namespace Reporting
                 For k = 1 To .NumCXVars
                     .Mdl.Vars(.NumNXVars + k) = CType(.CVars(k).Clone(), Factors.FactorType)
                     .Mdl.Vars(.NumNXVars + k).Fixed = 2
-                    CellWriter.ApplyCategoricalOptions(.Mdl.Vars(.NumNXVars + k))
+                    CellWriter.PrepareFactor(.Mdl.Vars(.NumNXVars + k))
                 Next
                 .Mdl.Vars(.YPos) = CType(.YVars(1).Clone(), Factors.FactorType)
                 .Mdl.Vars(.YPos).Fixed = 1

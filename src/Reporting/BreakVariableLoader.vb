@@ -43,7 +43,7 @@ Namespace Reporting
                     ' This runs after the codes are copied, so it applies to the codes just
                     ' copied.
                     CellWriter.SortMissing(FactorList(Breaks.NumBreakVars).Var)
-                    CellWriter.SetOnline(FactorList(Breaks.NumBreakVars))
+                    CellWriter.PrepareFactor(FactorList(Breaks.NumBreakVars))
                     FactorList(Breaks.NumBreakVars).VarName = CellWriter.ComputeLimit(Breaks.VariableNames, 0, 0, .Var.VarNo)
                     FactorList(Breaks.NumBreakVars).VarLabel = CellWriter.GetVarLabel(.Var.VarNo)
                 End With
@@ -90,7 +90,7 @@ Namespace Reporting
                     End If
 
                     CellWriter.SortMissing(FactorList(Breaks.NumBreakVars).Var)
-                    CellWriter.SetOnline(FactorList(Breaks.NumBreakVars))
+                    CellWriter.PrepareFactor(FactorList(Breaks.NumBreakVars))
                     FactorList(Breaks.NumBreakVars).VarName = CellWriter.ComputeLimit(Breaks.VariableNames, 0, 0, .Var.VarNo)
                     FactorList(Breaks.NumBreakVars).VarLabel = CellWriter.GetVarLabel(.Var.VarNo)
                 End With
@@ -133,7 +133,7 @@ Namespace Reporting
                         Next
                     End If
                     CellWriter.SortMissing(FactorList(Breaks.NumBreakVars).Var)
-                    CellWriter.SetOnline(FactorList(Breaks.NumBreakVars))
+                    CellWriter.PrepareFactor(FactorList(Breaks.NumBreakVars))
                     FactorList(Breaks.NumBreakVars).VarName = CellWriter.ComputeLimit(Breaks.VariableNames, 0, 0, .Var.VarNo)
                     FactorList(Breaks.NumBreakVars).VarLabel = CellWriter.GetVarLabel(.Var.VarNo)
                 End With
@@ -202,8 +202,8 @@ Namespace Reporting
                     .DecimalPlaces = rd0
                     .Var.InternalType = FENBEFEN.Enums._InternalType.Text
                     CellWriter.SortMissing(FactorList(rk).Var)
-                    ' Only categorical entries get SetOnline.
-                    CellWriter.SetOnline(FactorList(rk))
+                    ' Only categorical entries get PrepareFactor.
+                    CellWriter.PrepareFactor(FactorList(rk))
                 End With
             Next
 
@@ -289,7 +289,7 @@ Namespace Reporting
                     .DecimalPlaces = round0
                     .Var.InternalType = FENBEFEN.Enums._InternalType.Text
                     CellWriter.SortMissing(FactorList(rk).Var)
-                    CellWriter.SetOnline(FactorList(rk))
+                    CellWriter.PrepareFactor(FactorList(rk))
                 End With
             Next
 
@@ -395,7 +395,7 @@ Namespace Reporting
                     .DecimalPlaces = round0
                     .Var.InternalType = FENBEFEN.Enums._InternalType.Text
                     CellWriter.SortMissing(FactorList(rk).Var)
-                    CellWriter.SetOnline(FactorList(rk))
+                    CellWriter.PrepareFactor(FactorList(rk))
                 End With
             Next
             For i = 1 To nybin

@@ -183,10 +183,6 @@ Partial Module CellWriter
         ReadSubgroup(row, size, table, flags, values, missingCount)
     End Sub
 
-    Sub FillRow(ByVal row As Integer, ByVal size As Integer, ByRef table(,) As Object, ByRef flags() As Boolean, ByRef values() As Object, ByRef missingCount As Integer)
-        ReadSubgroup(row, size, table, flags, values, missingCount)
-    End Sub
-
     Sub PutRowInArray(ByVal row As Integer, ByVal size As Integer, ByRef table(,) As Object, ByRef flags() As Boolean, ByRef values() As Object, ByRef missingCount As Integer)
         ReadSubgroup(row, size, table, flags, values, missingCount)
     End Sub
@@ -320,71 +316,11 @@ Partial Module CellWriter
         PrepareFactor(factor)
     End Sub
 
-    Sub ResetFactor(ByRef factor As Factors.FactorType)
-        PrepareFactor(factor)
-    End Sub
-
-    Sub CheckFactor(ByRef factor As Factors.FactorType)
-        PrepareFactor(factor)
-    End Sub
-
-    Sub SetOnline(ByRef factor As Factors.FactorType)
-        PrepareFactor(factor)
-    End Sub
-
-    Sub ClearFactor(ByRef factor As Factors.FactorType)
-        PrepareFactor(factor)
-    End Sub
-
     Sub LoadFactorData(ByRef factor As Factors.FactorType)
         PrepareFactor(factor)
     End Sub
 
-    Sub LoadFactorStats(ByRef factor As Factors.FactorType)
-        PrepareFactor(factor)
-    End Sub
-
-    Sub LoadCategories(ByRef factor As Factors.FactorType)
-        PrepareFactor(factor)
-    End Sub
-
     Sub InitCategoryFactor(ByRef factor As Factors.FactorType)
-        PrepareFactor(factor)
-    End Sub
-
-    Sub PrepareCategories(ByRef factor As Factors.FactorType)
-        PrepareFactor(factor)
-    End Sub
-
-    Sub LoadLevels(ByRef factor As Factors.FactorType)
-        PrepareFactor(factor)
-    End Sub
-
-    Sub FillBlankLevels(ByRef factor As Factors.FactorType)
-        PrepareFactor(factor)
-    End Sub
-
-    Sub ApplyCategoricalOptions(ByRef factor As Factors.FactorType)
-        PrepareFactor(factor)
-    End Sub
-
-    Sub ClearCodes(ByRef factor As Factors.FactorType)
-        PrepareFactor(factor)
-    End Sub
-
-    Sub GetForceType(ByRef factor As Factors.FactorType)
-        PrepareFactor(factor)
-    End Sub
-
-    Sub AssignNewVariable(ByRef factor As Factors.FactorType)
-        PrepareFactor(factor)
-    End Sub
-
-    Sub AllocateLabel(ByRef factor As Factors.FactorType)
-        PrepareFactor(factor)
-    End Sub
-
-    Sub SetIndicators(ByRef factor As Factors.FactorType)
         PrepareFactor(factor)
     End Sub
 

@@ -49,7 +49,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                             ' The flag array is rebuilt for each row, so no stale missing-value
                             ' flags carry over.
                             ReDim _flagArray(_chartParams.SubgroupSize)
-                            CellWriter.FillRow(_xbarPoints(_currentIndex).Row, _chartParams.SubgroupSize, _table, _flagArray, _blockLabels, _envelopeCount)
+                            CellWriter.ReadSubgroup(_xbarPoints(_currentIndex).Row, _chartParams.SubgroupSize, _table, _flagArray, _blockLabels, _envelopeCount)
                         Else
                             'With userows not checked, calc the count data here
                             CellWriter.ReadRecord(_xbarPoints(_currentIndex).Row, _chartParams.NumVars, _primaryValues, _blockLabels, _envelopeCount)

@@ -448,9 +448,9 @@ Module ModelBuilder
             model.TPos = 0
         End If
 
-        CellWriter.PrepareCategories(model.Vars(model.YPos))
+        CellWriter.PrepareFactor(model.Vars(model.YPos))
         For catIndex = 1 To model.NumCXVars
-            CellWriter.PrepareCategories(model.Vars(catIndex + model.NumNXVars))
+            CellWriter.PrepareFactor(model.Vars(catIndex + model.NumNXVars))
         Next catIndex
 
         ' VLab(0) holds the same fixed label that terms without variables get in SetupAxisLabels.

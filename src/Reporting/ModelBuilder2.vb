@@ -518,7 +518,7 @@ Namespace Reporting
 					If .NumYVars > 0 Then Iv = Iv + 1 : .Mdl.Vars(Iv) = .YVars(1).Clone() : .Mdl.Vars(Iv).Fixed = 1
 					If .NumFVars > 0 Then Iv = Iv + 1 : .Mdl.Vars(Iv) = .FVars(1).Clone() : .Mdl.Vars(Iv).Fixed = 4
 					For Icx = 1 To .NumCXVars
-						CellWriter.AssignNewVariable(.Mdl.Vars(.NumNXVars + Icx))
+						CellWriter.PrepareFactor(.Mdl.Vars(.NumNXVars + Icx))
 					Next Icx
 					ReDim .Mdl.VLab(.NumVars)
 					.Mdl.VLab(0) = StringTable.GetString(387269)
@@ -601,7 +601,7 @@ Namespace Reporting
 				For Icx = 1 To mr.NumCXVars : Iv = Iv + 1 : mr.Mdl.Vars(Iv) = mr.CVars(Icx).Clone() : mr.Mdl.Vars(Iv).Fixed = 2 : Next Icx
 				If mr.NumYVars > 0 Then Iv = Iv + 1 : mr.Mdl.Vars(Iv) = mr.YVars(1).Clone() : mr.Mdl.Vars(Iv).Fixed = 1
 				If mr.NumFVars > 0 Then Iv = Iv + 1 : mr.Mdl.Vars(Iv) = mr.FVars(1).Clone() : mr.Mdl.Vars(Iv).Fixed = 4
-				For Icx = 1 To mr.NumCXVars : CellWriter.AssignNewVariable(mr.Mdl.Vars(mr.NumNXVars + Icx)) : Next Icx
+				For Icx = 1 To mr.NumCXVars : CellWriter.PrepareFactor(mr.Mdl.Vars(mr.NumNXVars + Icx)) : Next Icx
 				ReDim mr.Mdl.VLab(mr.NumVars)
 				mr.Mdl.VLab(0) = StringTable.GetString(387269)
 				ReDim mr.Vt(mr.NumVars)
@@ -671,7 +671,7 @@ Namespace Reporting
 					If .NumYVars > 0 Then Iv = Iv + 1 : .Mdl.Vars(Iv) = .YVars(1).Clone() : .Mdl.Vars(Iv).Fixed = 1
 					If .NumFVars > 0 Then Iv = Iv + 1 : .Mdl.Vars(Iv) = .FVars(1).Clone() : .Mdl.Vars(Iv).Fixed = 4
 					For Icx = 1 To .NumCXVars
-						CellWriter.AssignNewVariable(.Mdl.Vars(.NumNXVars + Icx))
+						CellWriter.PrepareFactor(.Mdl.Vars(.NumNXVars + Icx))
 					Next Icx
 					ReDim .Mdl.VLab(.NumVars)
 					.Mdl.VLab(0) = StringTable.GetString(387269)

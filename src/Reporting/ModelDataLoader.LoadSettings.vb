@@ -261,7 +261,7 @@ Namespace Reporting
                 ' the response. With 2 covariates and 3 classes, slots 1-2 are covariates, 3-6 are
                 ' factors and 7 is the response.
                 For n = 1 To .MxM.NumCXVars
-                    CellWriter.ResetFactor(.MxM.CVars(n))
+                    CellWriter.PrepareFactor(.MxM.CVars(n))
                     .MxM.CVars(n).Fixed = 2
                     .MxM.CVars(n).Var.InternalType = _InternalType.TextOrNumeric
                     .MxM.Mdl.Vars(n + .MxM.NumNXVars) = CType(.MxM.CVars(n).Clone(), Factors.FactorType)

@@ -512,7 +512,7 @@ Namespace Reporting
             ' follow them. With 4 predictors and 3 class-type entries, they fill positions 5 to 7.
             ReDim Preserve PoolBase.MxM.Mdl.Vars(PoolBase.MxM.NumVars)
             For i = 1 To PoolBase.MxM.NumCXVars
-                CellWriter.ClearFactor(PoolBase.MxM.CVars(i))
+                CellWriter.PrepareFactor(PoolBase.MxM.CVars(i))
                 ' Fixed = 2 marks class and subject variables. The covariance and group lookups
                 ' below accept only these.
                 PoolBase.MxM.CVars(i).Fixed = 2

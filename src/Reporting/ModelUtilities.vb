@@ -352,9 +352,9 @@ Module ModelUtilities
         Else
             Mdl.TPos = 0
         End If
-        Call CellWriter.GetForceType(Mdl.Vars(Mdl.YPos))
+        Call CellWriter.PrepareFactor(Mdl.Vars(Mdl.YPos))
         For j = 1 To Mdl.NumCXVars
-            Call CellWriter.GetForceType(Mdl.Vars(j + Mdl.NumNXVars))
+            Call CellWriter.PrepareFactor(Mdl.Vars(j + Mdl.NumNXVars))
         Next j
         ReDim Mdl.VLab(Mdl.NumVars)
         Mdl.VLab(0) = StringTable.GetString(387269)

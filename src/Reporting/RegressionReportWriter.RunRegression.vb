@@ -250,11 +250,11 @@ Partial Friend NotInheritable Class RegressionReportWriter
             ''''''''''''''''''''''''
 
             'Do the Y variable
-            CellWriter.FillBlankLevels(.Model.Vars(.YPos))
+            CellWriter.PrepareFactor(.Model.Vars(.YPos))
 
             'Do the expose variables.
             For K = 1 To .NumCXVars
-                CellWriter.FillBlankLevels(.Model.Vars(.NumNXVars + K))
+                CellWriter.PrepareFactor(.Model.Vars(.NumNXVars + K))
             Next K
 
             ReDim .Model.VLab(.NumVars)

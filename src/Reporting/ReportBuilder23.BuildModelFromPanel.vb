@@ -192,7 +192,7 @@ Partial Friend NotInheritable Class ReportBuilder23
             _analysis.Model.Vars(_colIndex) = _factorList(_currentX).Clone
             _analysis.Model.Vars(_colIndex).Fixed = 2
             _analysis.Model.Vars(_colIndex).Var.InternalType = FENBEFEN.Enums._InternalType.TextOrNumeric
-            CellWriter.LoadLevels(_analysis.Model.Vars(_colIndex))
+            CellWriter.PrepareFactor(_analysis.Model.Vars(_colIndex))
         Next
 
         ' _factorList is reused for each single-variable pick from here on. This must stay after
@@ -237,7 +237,7 @@ Partial Friend NotInheritable Class ReportBuilder23
             _analysis.SVar = _colIndex
             _analysis.SRow1 = _factorList(1).Var.VarNo
             _analysis.SLabel = ColumnWriter.FormatFactor(_factorList(1), _legendPosition, 0)
-            CellWriter.LoadLevels(_analysis.Model.Vars(_colIndex))
+            CellWriter.PrepareFactor(_analysis.Model.Vars(_colIndex))
 
             _analysis.STitle = Trim(_rulerList(5).ParmString(0))
             _analysis.STitle2 = Trim(_rulerList(6).ParmString(0))

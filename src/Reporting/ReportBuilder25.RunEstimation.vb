@@ -306,7 +306,7 @@ Partial Friend NotInheritable Class ReportBuilder25
                 ' cleared and rebuilt from the data, and values are read as text or numeric.
                 If .Type = 1 Then
                     .XVar.Fixed = 2
-                    Call CellWriter.ClearCodes(.XVar)
+                    Call CellWriter.PrepareFactor(.XVar)
                     _valueSettings(_fillIndex).InternalType = FENBEFEN.Enums._InternalType.TextOrNumeric
                 End If
                 _maxLines = CellWriter.CountObservations(.XVar.Var.VarNo, _lineCount)

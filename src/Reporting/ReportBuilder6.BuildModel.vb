@@ -245,7 +245,7 @@ Partial Friend NotInheritable Class ReportBuilder6
         _rowHeight = _regressionModel.Mdl.NumXVars + 1
         'Make categorical SATGen option global
         For _termIndex = 1 To _regressionModel.NumCXVars
-            CellWriter.ApplyCategoricalOptions(_regressionModel.Mdl.Vars(_regressionModel.NumNXVars + _termIndex))
+            CellWriter.PrepareFactor(_regressionModel.Mdl.Vars(_regressionModel.NumNXVars + _termIndex))
         Next _termIndex
 
         ReDim _regressionModel.Mdl.VLab(_regressionModel.NumVars)

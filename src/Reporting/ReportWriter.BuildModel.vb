@@ -213,9 +213,9 @@ Partial Friend NotInheritable Class ReportWriter
         End If
 
         ' Extract indicator variables
-        CellWriter.SetIndicators(_model.ModelType.Vars(_model.Attempts))
+        CellWriter.PrepareFactor(_model.ModelType.Vars(_model.Attempts))
         For ActiveIndex = 1 To _model.Rows
-            CellWriter.SetIndicators(_model.ModelType.Vars(_model.Rounds + ActiveIndex))
+            CellWriter.PrepareFactor(_model.ModelType.Vars(_model.Rounds + ActiveIndex))
         Next
 
         ReDim _model.ModelType.VLab(_model.Outcomes)

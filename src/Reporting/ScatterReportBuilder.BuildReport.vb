@@ -293,7 +293,7 @@ Namespace Reporting
                     ' are read as text or numeric.
                     If .Type = 1 Then
                         .XVar.Fixed = 2
-                        Call CellWriter.LoadCategories(.XVar)
+                        Call CellWriter.PrepareFactor(.XVar)
                         ValueTypes(LoopIndex).InternalType = FENBEFEN.Enums._InternalType.TextOrNumeric
                     End If
                     ' NumColsAlphas becomes the largest observation count over all entries. It
