@@ -470,15 +470,15 @@ Namespace FENBEFEN
                                 ' columns, which are written at the observation's original Row.
                                 Call GroupUpdater.CFGrpXY(J, ReportType, Gr(GNum), PredValue)
                                 If ReportType.StoreResid > 0 Then _
-                                CellWriter.AddWeighted(PredValue.Resid, .Row, ReportType.StoreResid)
+                                CellWriter.WriteNumber(PredValue.Resid, .Row, ReportType.StoreResid)
                                 If ReportType.StoreYhat > 0 Then _
-                                CellWriter.AddWeighted(PredValue.Yhat, .Row, ReportType.StoreYhat)
+                                CellWriter.WriteNumber(PredValue.Yhat, .Row, ReportType.StoreYhat)
 
                                 If ReportType.StoreLCL > 0 Or ReportType.StoreUCL > 0 Then
                                     If ReportType.StoreLCL > 0 Then _
-                                        CellWriter.AddWeighted(PredValue.LCL, .Row, ReportType.StoreLCL)
+                                        CellWriter.WriteNumber(PredValue.LCL, .Row, ReportType.StoreLCL)
                                     If ReportType.StoreUCL > 0 Then _
-                                         CellWriter.AddWeighted(PredValue.UCL, .Row, ReportType.StoreUCL)
+                                         CellWriter.WriteNumber(PredValue.UCL, .Row, ReportType.StoreUCL)
                                 End If
                             End With
                         Next J

@@ -66,7 +66,7 @@ Namespace Reporting
                                             ' first column gets Xd(2). Values go to columns FCol
                                             ' through FCol + NCols - 1; for example, FCol 5 and
                                             ' NCols 3 give columns 5, 6 and 7.
-                                            Call CellWriter.AddWeighted(.Xd(Order + Parameters2.ReportData.Intercept), [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
+                                            Call CellWriter.WriteNumber(.Xd(Order + Parameters2.ReportData.Intercept), [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
                                         Next Order
 
 
@@ -83,77 +83,77 @@ Namespace Reporting
 
                                     Case 3
                                         For Order = 1 To Parameters2.StoreInfo.SV(ItemIndex).NCols
-                                            Call CellWriter.AddWeighted(.Pred(Order).Value, [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
+                                            Call CellWriter.WriteNumber(.Pred(Order).Value, [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
                                         Next Order
 
                                     Case 4
                                         For Order = 1 To Parameters2.StoreInfo.SV(ItemIndex).NCols
-                                            Call CellWriter.AddWeighted(.Pred(Order).Lower, [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
+                                            Call CellWriter.WriteNumber(.Pred(Order).Lower, [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
                                         Next Order
 
                                     Case 5
                                         For Order = 1 To Parameters2.StoreInfo.SV(ItemIndex).NCols
-                                            Call CellWriter.AddWeighted(.Pred(Order).Upper, [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
+                                            Call CellWriter.WriteNumber(.Pred(Order).Upper, [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
                                         Next Order
 
                                     Case 6
                                         For Order = 1 To Parameters2.StoreInfo.SV(ItemIndex).NCols
-                                            Call CellWriter.AddWeighted(.Score(Order).Value, [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
+                                            Call CellWriter.WriteNumber(.Score(Order).Value, [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
                                         Next Order
 
                                     Case 7
                                         For Order = 1 To Parameters2.StoreInfo.SV(ItemIndex).NCols
-                                            Call CellWriter.AddWeighted(.Score(Order).Lower, [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
+                                            Call CellWriter.WriteNumber(.Score(Order).Lower, [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
                                         Next Order
 
                                     Case 8
                                         For Order = 1 To Parameters2.StoreInfo.SV(ItemIndex).NCols
-                                            Call CellWriter.AddWeighted(.Score(Order).Upper, [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
+                                            Call CellWriter.WriteNumber(.Score(Order).Upper, [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
                                         Next Order
 
                                     Case 9
                                         For Order = 1 To Parameters2.StoreInfo.SV(ItemIndex).NCols
-                                            Call CellWriter.AddWeighted(.Resid(Order), [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
+                                            Call CellWriter.WriteNumber(.Resid(Order), [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
                                         Next Order
 
                                     Case 10
                                         For Order = 1 To Parameters2.StoreInfo.SV(ItemIndex).NCols
                                             ' ResidD is a single value, so the same number is
                                             ' repeated in each of the item's NCols columns.
-                                            Call CellWriter.AddWeighted(.ResidD, [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
+                                            Call CellWriter.WriteNumber(.ResidD, [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
                                         Next Order
 
                                     Case 11
                                         For Order = 1 To Parameters2.StoreInfo.SV(ItemIndex).NCols
                                             ' ResidP is a single value, so it is repeated in each
                                             ' of the item's NCols columns.
-                                            Call CellWriter.AddWeighted(.ResidP, [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
+                                            Call CellWriter.WriteNumber(.ResidP, [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
                                         Next Order
 
                                     Case 12
                                         For Order = 1 To Parameters2.StoreInfo.SV(ItemIndex).NCols
-                                            Call CellWriter.AddWeighted(.Hat(Order), [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
+                                            Call CellWriter.WriteNumber(.Hat(Order), [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
                                         Next Order
 
                                     Case 13
                                         For Order = 1 To Parameters2.StoreInfo.SV(ItemIndex).NCols
-                                            Call CellWriter.AddWeighted(.DFC(Order), [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
+                                            Call CellWriter.WriteNumber(.DFC(Order), [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
                                         Next Order
 
                                     Case 14
                                         For Order = 1 To Parameters2.StoreInfo.SV(ItemIndex).NCols
-                                            Call CellWriter.AddWeighted(.DFCBar(Order), [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
+                                            Call CellWriter.WriteNumber(.DFCBar(Order), [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
                                         Next Order
 
                                     Case 15
                                         For Order = 1 To Parameters2.StoreInfo.SV(ItemIndex).NCols
-                                            Call CellWriter.AddWeighted(.DFChi2(Order), [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
+                                            Call CellWriter.WriteNumber(.DFChi2(Order), [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
                                         Next Order
 
 
                                     Case 16
                                         For Order = 1 To Parameters2.StoreInfo.SV(ItemIndex).NCols
-                                            Call CellWriter.AddWeighted(.DFDev(Order), [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
+                                            Call CellWriter.WriteNumber(.DFDev(Order), [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
                                         Next Order
 
                                 End Select
@@ -173,7 +173,7 @@ Namespace Reporting
                 For [Step] = 1 To Parameters2.NumParameters
                     For Order = 1 To Parameters2.NumParameters
 
-                        Call CellWriter.AddWeighted(_subModel.Hessian([Step], Order), [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
+                        Call CellWriter.WriteNumber(_subModel.Hessian([Step], Order), [Step], Parameters2.StoreInfo.SV(ItemIndex).FCol + Order - 1)
 
                     Next Order
                 Next [Step]

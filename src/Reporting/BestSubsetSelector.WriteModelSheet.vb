@@ -63,7 +63,7 @@ Namespace Reporting
                                             For FirstIndex = 1 To Data.Store.SV(Width).NCols
                                                 ' Xd is read shifted by Intercept. With Intercept =
                                                 ' 1, the first written column takes Xd(2).
-                                                CellWriter.AddWeighted(.Xd(FirstIndex + Data.ReportData.Intercept), TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
+                                                CellWriter.WriteNumber(.Xd(FirstIndex + Data.ReportData.Intercept), TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
                                             Next
                                         Case 2
                                             ' A PredGroup of 0 means there is no predicted
@@ -77,62 +77,62 @@ Namespace Reporting
                                             End If
                                         Case 3
                                             For FirstIndex = 1 To Data.Store.SV(Width).NCols
-                                                CellWriter.AddWeighted(.Pred(FirstIndex).Value, TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
+                                                CellWriter.WriteNumber(.Pred(FirstIndex).Value, TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
                                             Next
                                         Case 4
                                             For FirstIndex = 1 To Data.Store.SV(Width).NCols
-                                                CellWriter.AddWeighted(.Pred(FirstIndex).Lower, TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
+                                                CellWriter.WriteNumber(.Pred(FirstIndex).Lower, TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
                                             Next
                                         Case 5
                                             For FirstIndex = 1 To Data.Store.SV(Width).NCols
-                                                CellWriter.AddWeighted(.Pred(FirstIndex).Upper, TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
+                                                CellWriter.WriteNumber(.Pred(FirstIndex).Upper, TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
                                             Next
                                         Case 6
                                             For FirstIndex = 1 To Data.Store.SV(Width).NCols
-                                                CellWriter.AddWeighted(.Score(FirstIndex).Value, TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
+                                                CellWriter.WriteNumber(.Score(FirstIndex).Value, TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
                                             Next
                                         Case 7
                                             For FirstIndex = 1 To Data.Store.SV(Width).NCols
-                                                CellWriter.AddWeighted(.Score(FirstIndex).Lower, TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
+                                                CellWriter.WriteNumber(.Score(FirstIndex).Lower, TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
                                             Next
                                         Case 8
                                             For FirstIndex = 1 To Data.Store.SV(Width).NCols
-                                                CellWriter.AddWeighted(.Score(FirstIndex).Upper, TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
+                                                CellWriter.WriteNumber(.Score(FirstIndex).Upper, TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
                                             Next
                                         Case 9
                                             For FirstIndex = 1 To Data.Store.SV(Width).NCols
-                                                CellWriter.AddWeighted(.Resid(FirstIndex), TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
+                                                CellWriter.WriteNumber(.Resid(FirstIndex), TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
                                             Next
                                         ' ResidD is a single value per observation, repeated in
                                         ' every column of this selection. The same holds for
                                         ' ResidP below.
                                         Case 10
                                             For FirstIndex = 1 To Data.Store.SV(Width).NCols
-                                                CellWriter.AddWeighted(.ResidD, TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
+                                                CellWriter.WriteNumber(.ResidD, TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
                                             Next
                                         Case 11
                                             For FirstIndex = 1 To Data.Store.SV(Width).NCols
-                                                CellWriter.AddWeighted(.ResidP, TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
+                                                CellWriter.WriteNumber(.ResidP, TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
                                             Next
                                         Case 12
                                             For FirstIndex = 1 To Data.Store.SV(Width).NCols
-                                                CellWriter.AddWeighted(.Hat(FirstIndex), TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
+                                                CellWriter.WriteNumber(.Hat(FirstIndex), TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
                                             Next
                                         Case 13
                                             For FirstIndex = 1 To Data.Store.SV(Width).NCols
-                                                CellWriter.AddWeighted(.DFC(FirstIndex), TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
+                                                CellWriter.WriteNumber(.DFC(FirstIndex), TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
                                             Next
                                         Case 14
                                             For FirstIndex = 1 To Data.Store.SV(Width).NCols
-                                                CellWriter.AddWeighted(.DFCBar(FirstIndex), TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
+                                                CellWriter.WriteNumber(.DFCBar(FirstIndex), TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
                                             Next
                                         Case 15
                                             For FirstIndex = 1 To Data.Store.SV(Width).NCols
-                                                CellWriter.AddWeighted(.DFChi2(FirstIndex), TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
+                                                CellWriter.WriteNumber(.DFChi2(FirstIndex), TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
                                             Next
                                         Case 16
                                             For FirstIndex = 1 To Data.Store.SV(Width).NCols
-                                                CellWriter.AddWeighted(.DFDev(FirstIndex), TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
+                                                CellWriter.WriteNumber(.DFDev(FirstIndex), TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
                                             Next
                                     End Select
                                 End If
@@ -147,7 +147,7 @@ Namespace Reporting
                 If Data.Store.SV(Width).NCols > 0 And Data.Store.SV(Width).Active = 1 Then
                     For TrialCount = 1 To Data.ParameterCount
                         For FirstIndex = 1 To Data.ParameterCount
-                            CellWriter.AddWeighted(SubModel.Hessian(TrialCount, FirstIndex), TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
+                            CellWriter.WriteNumber(SubModel.Hessian(TrialCount, FirstIndex), TrialCount, Data.Store.SV(Width).FCol + FirstIndex - 1)
                         Next
                     Next
                 End If

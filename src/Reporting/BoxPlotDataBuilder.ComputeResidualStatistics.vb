@@ -75,21 +75,21 @@ Private Sub ComputeResidualStatistics()
             If .S.SV(CurrentCase).Active = 1 Then
               Select Case CurrentCase
                 Case 1
-                  CellWriter.AddWeighted(CurrentObservation.Pred.Predicted, RowUsedFlag, .S.SV(CurrentCase).FCol)
+                  CellWriter.WriteNumber(CurrentObservation.Pred.Predicted, RowUsedFlag, .S.SV(CurrentCase).FCol)
                 Case 2
-                  CellWriter.AddWeighted(CurrentObservation.Pred.Residual, RowUsedFlag, .S.SV(CurrentCase).FCol)
+                  CellWriter.WriteNumber(CurrentObservation.Pred.Residual, RowUsedFlag, .S.SV(CurrentCase).FCol)
                 Case 3
-                  CellWriter.AddWeighted(CurrentObservation.Pred.MeanLimits.SE, RowUsedFlag, .S.SV(CurrentCase).FCol)
+                  CellWriter.WriteNumber(CurrentObservation.Pred.MeanLimits.SE, RowUsedFlag, .S.SV(CurrentCase).FCol)
                 Case 4
-                  CellWriter.AddWeighted(CurrentObservation.Pred.MeanLimits.Lower, RowUsedFlag, .S.SV(CurrentCase).FCol)
+                  CellWriter.WriteNumber(CurrentObservation.Pred.MeanLimits.Lower, RowUsedFlag, .S.SV(CurrentCase).FCol)
                 Case 5
-                  CellWriter.AddWeighted(CurrentObservation.Pred.MeanLimits.Upper, RowUsedFlag, .S.SV(CurrentCase).FCol)
+                  CellWriter.WriteNumber(CurrentObservation.Pred.MeanLimits.Upper, RowUsedFlag, .S.SV(CurrentCase).FCol)
                 Case 6
-                  CellWriter.AddWeighted(CurrentObservation.Pred.PredLimits.SE, RowUsedFlag, .S.SV(CurrentCase).FCol)
+                  CellWriter.WriteNumber(CurrentObservation.Pred.PredLimits.SE, RowUsedFlag, .S.SV(CurrentCase).FCol)
                 Case 7
-                  CellWriter.AddWeighted(CurrentObservation.Pred.PredLimits.Lower, RowUsedFlag, .S.SV(CurrentCase).FCol)
+                  CellWriter.WriteNumber(CurrentObservation.Pred.PredLimits.Lower, RowUsedFlag, .S.SV(CurrentCase).FCol)
                 Case 8
-                  CellWriter.AddWeighted(CurrentObservation.Pred.PredLimits.Upper, RowUsedFlag, .S.SV(CurrentCase).FCol)
+                  CellWriter.WriteNumber(CurrentObservation.Pred.PredLimits.Upper, RowUsedFlag, .S.SV(CurrentCase).FCol)
               End Select
             End If
           Next

@@ -78,13 +78,13 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 					NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(570922) & FirstIndex)
 				End With
 			End If
-			CellWriter.ConvertValue(XBars(FirstIndex).xbar, 1, 1, XBars(FirstIndex).Row, Lengths, CellGrid)
+			CellWriter.WriteStorageValue(XBars(FirstIndex).xbar, 1, 1, XBars(FirstIndex).Row, Lengths, CellGrid)
 			' The second column holds the range when RangeChart is 0, otherwise the standard
 			' deviation.
 			If _chartParams.RangeChart = 0 Then
-				CellWriter.ConvertValue(XBars(FirstIndex).Range, 2, 1, XBars(FirstIndex).Row, Lengths, CellGrid)
+				CellWriter.WriteStorageValue(XBars(FirstIndex).Range, 2, 1, XBars(FirstIndex).Row, Lengths, CellGrid)
 			Else
-				CellWriter.ConvertValue(XBars(FirstIndex).SD, 2, 1, XBars(FirstIndex).Row, Lengths, CellGrid)
+				CellWriter.WriteStorageValue(XBars(FirstIndex).SD, 2, 1, XBars(FirstIndex).Row, Lengths, CellGrid)
 			End If
 		Next FirstIndex
 	End Sub

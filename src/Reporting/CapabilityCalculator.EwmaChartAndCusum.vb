@@ -155,7 +155,7 @@ Namespace Reporting
             With Panel
                 NoteWriter.AppendText(.RichTextBox_Notes, Tokens(49))
             End With
-            ' Buckets(1) is set before any value is written through ConvertValue.
+            ' Buckets(1) is set before any value is written through WriteStorageValue.
             Buckets(1) = 1
             For Column = 1 To QcParams.obscount
                 If Column Mod 1000 = 0 Then
@@ -166,14 +166,14 @@ Namespace Reporting
                 End If
 
                 With SubgroupRows(Column)
-                    CellWriter.ConvertValue(.xbar, 1, 1, SubgroupRows(Column).Row, Buckets, Cells)
+                    CellWriter.WriteStorageValue(.xbar, 1, 1, SubgroupRows(Column).Row, Buckets, Cells)
 
                     ' Column 2 holds the range when RangeChart is 0 and the standard deviation
                     ' otherwise.
                     If QcParams.RangeChart = 0 Then
-                        CellWriter.ConvertValue(SubgroupRows(Column).Range, 2, 1, SubgroupRows(Column).Row, Buckets, Cells)
+                        CellWriter.WriteStorageValue(SubgroupRows(Column).Range, 2, 1, SubgroupRows(Column).Row, Buckets, Cells)
                     Else
-                        CellWriter.ConvertValue(SubgroupRows(Column).SD, 2, 1, SubgroupRows(Column).Row, Buckets, Cells)
+                        CellWriter.WriteStorageValue(SubgroupRows(Column).SD, 2, 1, SubgroupRows(Column).Row, Buckets, Cells)
                     End If
 
                 End With

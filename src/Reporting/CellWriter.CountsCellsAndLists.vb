@@ -54,7 +54,7 @@ Partial Module CellWriter
     '---------------------------------------------------------------- writing cases
 
     ''' <summary>Writes a result to the data sheet at row and column (1-based); -1.7E+308 empties the cell.</summary>
-    Sub AddWeighted(ByVal value As Double, ByVal row As Integer, ByVal column As Integer)
+    Sub WriteNumber(ByVal value As Double, ByVal row As Integer, ByVal column As Integer)
         PutCell(value, row, column)
     End Sub
 
@@ -121,13 +121,9 @@ Partial Module CellWriter
     End Sub
 
     ''' <summary>Writes value at row in the index-th storage column of result item, when one is set.</summary>
-    Sub ConvertValue(ByVal value As Double, ByVal item As Integer, ByVal index As Integer, ByVal row As Integer, ByRef counts() As Integer, ByRef columns(,) As Integer)
+    Sub WriteStorageValue(ByVal value As Double, ByVal item As Integer, ByVal index As Integer, ByVal row As Integer, ByRef counts() As Integer, ByRef columns(,) As Integer)
         If item > UBound(counts) OrElse index > counts(item) OrElse index > UBound(columns, 2) Then Exit Sub
         If columns(item, index) > 0 Then PutCell(value, row, columns(item, index))
-    End Sub
-
-    Sub ApplyUpdate(ByVal value As Double, ByVal item As Integer, ByVal index As Integer, ByVal row As Integer, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ConvertValue(value, item, index, row, counts, columns)
     End Sub
 
     '---------------------------------------------------------------- whole columns

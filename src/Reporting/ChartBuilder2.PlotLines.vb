@@ -179,11 +179,11 @@ Partial Friend NotInheritable Class ChartBuilder2
             End If
             ' The mean goes to column 1 and the range or SD goes to column 2, both at the
             ' subgroup's own row number.
-            CellWriter.ConvertValue(XBars(Row).xbar, 1, 1, XBars(Row).Row, Choices, Indices)
+            CellWriter.WriteStorageValue(XBars(Row).xbar, 1, 1, XBars(Row).Row, Choices, Indices)
             If ChartParams.RangeChart = 0 Then
-                CellWriter.ConvertValue(XBars(Row).Range, 2, 1, XBars(Row).Row, Choices, Indices)
+                CellWriter.WriteStorageValue(XBars(Row).Range, 2, 1, XBars(Row).Row, Choices, Indices)
             Else
-                CellWriter.ConvertValue(XBars(Row).SD, 2, 1, XBars(Row).Row, Choices, Indices)
+                CellWriter.WriteStorageValue(XBars(Row).SD, 2, 1, XBars(Row).Row, Choices, Indices)
             End If
 
 

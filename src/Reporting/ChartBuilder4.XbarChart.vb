@@ -305,7 +305,7 @@ Partial Friend NotInheritable Class ChartBuilder4
 				End If
 
 
-			Call CellWriter.ConvertValue(XbarItems(SelectedIndex).xbar, _
+			Call CellWriter.WriteStorageValue(XbarItems(SelectedIndex).xbar, _
 			                   1, _
 			                   1, _
 			        XbarItems(SelectedIndex).Row, _

@@ -179,11 +179,11 @@ Partial Friend NotInheritable Class ChartCalculator
             End If
             ' Column 1 takes the subgroup mean and column 2 takes the range or SD, both on the
             ' subgroup's own row.
-            CellWriter.ConvertValue(Bars(AxisCount).xbar, 1, 1, Bars(AxisCount).Row, StatusCodes, PlotGridIndices)
+            CellWriter.WriteStorageValue(Bars(AxisCount).xbar, 1, 1, Bars(AxisCount).Row, StatusCodes, PlotGridIndices)
             If Parameters.RangeChart = 0 Then
-                CellWriter.ConvertValue(Bars(AxisCount).Range, 2, 1, Bars(AxisCount).Row, StatusCodes, PlotGridIndices)
+                CellWriter.WriteStorageValue(Bars(AxisCount).Range, 2, 1, Bars(AxisCount).Row, StatusCodes, PlotGridIndices)
             Else
-                CellWriter.ConvertValue(Bars(AxisCount).SD, 2, 1, Bars(AxisCount).Row, StatusCodes, PlotGridIndices)
+                CellWriter.WriteStorageValue(Bars(AxisCount).SD, 2, 1, Bars(AxisCount).Row, StatusCodes, PlotGridIndices)
             End If
         Next AxisCount
     End Sub

@@ -178,7 +178,7 @@ Namespace Reporting
 				If CurrentRow Mod 500 = 0 Then
 					ProgressReporter.DoEvents()
 				End If
-				CellWriter.ConvertValue(Subgroups(CurrentRow).xbar, 1, 1, Subgroups(CurrentRow).Row, Offsets, Matrix)
+				CellWriter.WriteStorageValue(Subgroups(CurrentRow).xbar, 1, 1, Subgroups(CurrentRow).Row, Offsets, Matrix)
 			Next
 			ProgressReporter.DoEvents()
 		End Sub

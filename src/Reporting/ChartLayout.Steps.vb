@@ -110,8 +110,8 @@ Partial Friend NotInheritable Class ChartLayout
                 Visible = LevelCodes(Axis)
                 TableBuilder.DecomposeValueByRadix(Visible, _options, LevelCounts, Ends)
                 Scale = PlotValues(EffectCell())
-                CellWriter.AddWeighted(Scale, Axis, CellInfo.StoreFlag)
-                CellWriter.AddWeighted(Means(Axis) - Scale, Axis, CellInfo.StoreFlag + 1)
+                CellWriter.WriteNumber(Scale, Axis, CellInfo.StoreFlag)
+                CellWriter.WriteNumber(Means(Axis) - Scale, Axis, CellInfo.StoreFlag + 1)
             End If
         Next Axis
     End Sub

@@ -111,11 +111,11 @@ Partial Friend NotInheritable Class ChartLimitCalculator
             End If
             ' The subgroup mean goes to column 1 and the range or SD to column 2, both on the
             ' subgroup's own Row.
-            Call CellWriter.ConvertValue(Subgroups(_pageNumber).xbar, 1, 1, Subgroups(_pageNumber).Row, _optionLimits, _plotCells)
+            Call CellWriter.WriteStorageValue(Subgroups(_pageNumber).xbar, 1, 1, Subgroups(_pageNumber).Row, _optionLimits, _plotCells)
             If Parameters.RangeChart = 0 Then
-                Call CellWriter.ConvertValue(Subgroups(_pageNumber).Range, 2, 1, Subgroups(_pageNumber).Row, _optionLimits, _plotCells)
+                Call CellWriter.WriteStorageValue(Subgroups(_pageNumber).Range, 2, 1, Subgroups(_pageNumber).Row, _optionLimits, _plotCells)
             Else
-                Call CellWriter.ConvertValue(Subgroups(_pageNumber).SD, 2, 1, Subgroups(_pageNumber).Row, _optionLimits, _plotCells)
+                Call CellWriter.WriteStorageValue(Subgroups(_pageNumber).SD, 2, 1, Subgroups(_pageNumber).Row, _optionLimits, _plotCells)
             End If
         Next _pageNumber
 

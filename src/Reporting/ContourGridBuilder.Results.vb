@@ -49,14 +49,14 @@ Partial Friend NotInheritable Class ContourGridBuilder
             ReferenceValues(Iteration) = Rotation
 
             If (Cursor > 0) Then
-                CellWriter.AddWeighted(Rotation, Locked, Cursor)
+                CellWriter.WriteNumber(Rotation, Locked, Cursor)
             End If
 
             'Target minus calculated response
             If (TargetValues(Iteration) <> -1.7E+308) Then
                 ScaledValues(Iteration) = TargetValues(Iteration) - Rotation
                 If (Marker > 0) Then
-                    CellWriter.AddWeighted(ScaledValues(Iteration), Locked, Marker)
+                    CellWriter.WriteNumber(ScaledValues(Iteration), Locked, Marker)
                 End If
             Else
                 ScaledValues(Iteration) = -1.7E+308
@@ -72,7 +72,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
                         If Rank <= Height Then
                             ' The term value is the derivative of the model with respect to that
                             ' term's coefficient, so it serves as the gradient.
-                            CellWriter.AddWeighted(StandardErrors(Bank), Locked, LevelIndices(Rank))
+                            CellWriter.WriteNumber(StandardErrors(Bank), Locked, LevelIndices(Rank))
                         End If
                     End If
                 Next Bank

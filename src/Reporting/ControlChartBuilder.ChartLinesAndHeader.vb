@@ -160,11 +160,11 @@ Partial Friend NotInheritable Class ControlChartBuilder
 			End If
 			' The subgroup mean goes to column 1 and the range or SD to column 2 of the subgroup's
 			' own row.
-			CellWriter.ConvertValue(XbarTypes(_tableRow).xbar, 1, 1, XbarTypes(_tableRow).Row, _cellIndices, _gridIndices)
+			CellWriter.WriteStorageValue(XbarTypes(_tableRow).xbar, 1, 1, XbarTypes(_tableRow).Row, _cellIndices, _gridIndices)
 			If Parameters.RangeChart = 0 Then
-				CellWriter.ConvertValue(XbarTypes(_tableRow).Range, 2, 1, XbarTypes(_tableRow).Row, _cellIndices, _gridIndices)
+				CellWriter.WriteStorageValue(XbarTypes(_tableRow).Range, 2, 1, XbarTypes(_tableRow).Row, _cellIndices, _gridIndices)
 			Else
-				CellWriter.ConvertValue(XbarTypes(_tableRow).SD, 2, 1, XbarTypes(_tableRow).Row, _cellIndices, _gridIndices)
+				CellWriter.WriteStorageValue(XbarTypes(_tableRow).SD, 2, 1, XbarTypes(_tableRow).Row, _cellIndices, _gridIndices)
 			End If
 		Next
 	End Sub

@@ -123,11 +123,11 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                 ProgressReporter.DoEvents()
                 NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(570922) & _plotGridCount)
             End If
-            CellWriter.ConvertValue(_xbarPoints(_plotGridCount).xbar, 1, 1, _xbarPoints(_plotGridCount).Row, _groupIndices, _scatterIndexTable)
+            CellWriter.WriteStorageValue(_xbarPoints(_plotGridCount).xbar, 1, 1, _xbarPoints(_plotGridCount).Row, _groupIndices, _scatterIndexTable)
             If (_chartParams.RangeChart = 0) Then
-                CellWriter.ConvertValue(_xbarPoints(_plotGridCount).Range, 2, 1, _xbarPoints(_plotGridCount).Row, _groupIndices, _scatterIndexTable) ' Branched on XbarS Jul 2017
+                CellWriter.WriteStorageValue(_xbarPoints(_plotGridCount).Range, 2, 1, _xbarPoints(_plotGridCount).Row, _groupIndices, _scatterIndexTable) ' Branched on XbarS Jul 2017
             Else
-                CellWriter.ConvertValue(_xbarPoints(_plotGridCount).SD, 2, 1, _xbarPoints(_plotGridCount).Row, _groupIndices, _scatterIndexTable)
+                CellWriter.WriteStorageValue(_xbarPoints(_plotGridCount).SD, 2, 1, _xbarPoints(_plotGridCount).Row, _groupIndices, _scatterIndexTable)
             End If
         Next
     End Sub

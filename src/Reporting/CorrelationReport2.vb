@@ -193,7 +193,7 @@ Friend NotInheritable Class CorrelationReport2
         Next itemIndex
 
         ' Slot 1 holds the Pearson group ranges and slot 2 the Spearman ranges, matching the
-        ' second argument of the ConvertValue calls.
+        ' second argument of the WriteStorageValue calls.
         groupCount = 2
 
         ReDim groupCounts(groupCount)
@@ -396,7 +396,7 @@ L1:     Cursor.Current = Cursors.Default
                 End If
                 For varA = 1 To groupCounts(2)
                     MatrixPrinter.MapToBlockIndex(varB, varA, cellRow, cellCol)
-                    CellWriter.ConvertValue(spearmanCorr(cellRow, cellCol), 2, varA, varB, groupCounts, groupRanges)
+                    CellWriter.WriteStorageValue(spearmanCorr(cellRow, cellCol), 2, varA, varB, groupCounts, groupRanges)
                 Next varA
             Next varB
         End If
@@ -653,7 +653,7 @@ L1:     Cursor.Current = Cursors.Default
                 End If
                 For varA = 1 To groupCounts(1)
                     MatrixPrinter.MapToBlockIndex(varB, varA, cellRow, cellCol)
-                    CellWriter.ConvertValue(pearsonCorr(cellRow, cellCol), 1, varA, varB, groupCounts, groupRanges)
+                    CellWriter.WriteStorageValue(pearsonCorr(cellRow, cellCol), 1, varA, varB, groupCounts, groupRanges)
                 Next varA
             Next varB
         End If

@@ -143,21 +143,21 @@ NextVariable:
                                 For _catIndex = 1 To _analysis.Schedule.SV(_currentIndex).NCols
                                     ' Multi-column variables fill FCol through FCol + NCols - 1,
                                     ' one X per column.
-                                    CellWriter.AddWeighted(.Xd(_catIndex), _rowIndex2, _
+                                    CellWriter.WriteNumber(.Xd(_catIndex), _rowIndex2, _
                                                            _analysis.Schedule.SV(_currentIndex).FCol + _catIndex - 1)
                                 Next
 
                             Case 2
-                                CellWriter.AddWeighted(.Xb, _rowIndex2, _
+                                CellWriter.WriteNumber(.Xb, _rowIndex2, _
                                                        _analysis.Schedule.SV(_currentIndex).FCol)
                             Case 3
-                                CellWriter.AddWeighted(.ExpXB, _rowIndex2, _
+                                CellWriter.WriteNumber(.ExpXB, _rowIndex2, _
                                                        _analysis.Schedule.SV(_currentIndex).FCol)
                             Case 4
-                                CellWriter.AddWeighted(.ExpXBR, _rowIndex2, _
+                                CellWriter.WriteNumber(.ExpXBR, _rowIndex2, _
                                                        _analysis.Schedule.SV(_currentIndex).FCol)
                             Case 5
-                                CellWriter.AddWeighted(.H0, _rowIndex2, _
+                                CellWriter.WriteNumber(.H0, _rowIndex2, _
                                                        _analysis.Schedule.SV(_currentIndex).FCol)
                             Case 6
                                 ' The -1.7E+308 value is treated as a missing marker. If either
@@ -168,10 +168,10 @@ NextVariable:
                                 Else
                                     _scratchValue = -1.7E+308
                                 End If
-                                CellWriter.AddWeighted(_scratchValue, _rowIndex2, _
+                                CellWriter.WriteNumber(_scratchValue, _rowIndex2, _
                                                        _analysis.Schedule.SV(_currentIndex).FCol)
                             Case 7     'S0
-                                CellWriter.AddWeighted(.S0, _rowIndex2, _
+                                CellWriter.WriteNumber(.S0, _rowIndex2, _
                                                        _analysis.Schedule.SV(_currentIndex).FCol)
                             Case 8
                                 ' The survival value is exp(-H0*ExpXB). For example, H0 = 0.5 and
@@ -190,38 +190,38 @@ NextVariable:
                                 Else
                                     _scratchValue = -1.7E+308
                                 End If
-                                CellWriter.AddWeighted(_scratchValue, _rowIndex2, _
+                                CellWriter.WriteNumber(_scratchValue, _rowIndex2, _
                                                        _analysis.Schedule.SV(_currentIndex).FCol)
                             Case 9
-                                CellWriter.AddWeighted(.ResidC, _rowIndex2, _
+                                CellWriter.WriteNumber(.ResidC, _rowIndex2, _
                                                        _analysis.Schedule.SV(_currentIndex).FCol)
                             Case 10
-                                CellWriter.AddWeighted(.ResidM, _rowIndex2, _
+                                CellWriter.WriteNumber(.ResidM, _rowIndex2, _
                                                        _analysis.Schedule.SV(_currentIndex).FCol)
                             Case 11
-                                CellWriter.AddWeighted(.ResidM0, _rowIndex2, _
+                                CellWriter.WriteNumber(.ResidM0, _rowIndex2, _
                                                        _analysis.Schedule.SV(_currentIndex).FCol)
                             Case 12
-                                CellWriter.AddWeighted(.ResidD, _rowIndex2, _
+                                CellWriter.WriteNumber(.ResidD, _rowIndex2, _
                                                        _analysis.Schedule.SV(_currentIndex).FCol)
                             Case 13
                                 ' These residuals are written only for rows with Censor = 1. Other
                                 ' rows leave their cells untouched.
                                 If .Censor = 1 Then
                                     For _catIndex = 1 To _analysis.Schedule.SV(_currentIndex).NCols
-                                        CellWriter.AddWeighted(.ResidS(_catIndex), _rowIndex2, _
+                                        CellWriter.WriteNumber(.ResidS(_catIndex), _rowIndex2, _
                                                                _analysis.Schedule.SV(_currentIndex).FCol + _catIndex - 1)
                                     Next
                                 End If
                             Case 14         'SchoenRes
                                 If .Censor = 1 Then
                                     For _catIndex = 1 To _analysis.Schedule.SV(_currentIndex).NCols
-                                        CellWriter.AddWeighted(.ResidSS(_catIndex), _rowIndex2, _
+                                        CellWriter.WriteNumber(.ResidSS(_catIndex), _rowIndex2, _
                                                                _analysis.Schedule.SV(_currentIndex).FCol + _catIndex - 1)
                                     Next
                                 End If
                             Case 15
-                                CellWriter.AddWeighted(.Alpha, _rowIndex2, _
+                                CellWriter.WriteNumber(.Alpha, _rowIndex2, _
                                                        _analysis.Schedule.SV(_currentIndex).FCol)
                         End Select
 NextColumn:

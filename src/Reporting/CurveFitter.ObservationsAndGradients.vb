@@ -95,19 +95,19 @@ Partial Friend NotInheritable Class CurveFitter
                 Call ProcessRow()
 
                 If SaveIndex > 0 Then
-                    Call CellWriter.AddWeighted(TailValue, SectionIndexLoop, SaveIndex)
+                    Call CellWriter.WriteNumber(TailValue, SectionIndexLoop, SaveIndex)
                 End If
 
                 If CheckIndex > 0 Then
-                    Call CellWriter.AddWeighted(AmpBuffer, SectionIndexLoop, CheckIndex)
+                    Call CellWriter.WriteNumber(AmpBuffer, SectionIndexLoop, CheckIndex)
                 End If
 
                 If FixedCount > 0 Or ResetIndex > 0 Then
                     If FixedCount > 0 Then
-                        Call CellWriter.AddWeighted(CoordX, SectionIndexLoop, FixedCount)
+                        Call CellWriter.WriteNumber(CoordX, SectionIndexLoop, FixedCount)
                     End If
                     If ResetIndex > 0 Then
-                        Call CellWriter.AddWeighted(DataMean, SectionIndexLoop, ResetIndex)
+                        Call CellWriter.WriteNumber(DataMean, SectionIndexLoop, ResetIndex)
                     End If
                 End If
             Next SectionIndexLoop

@@ -106,17 +106,17 @@ Partial Friend NotInheritable Class CurveFitter2
             For ColumnPrint = 1 To FitType.FPT.NumObs
                 ProcessObservation()
                 If TermIndex > 0 Then
-                    CellWriter.AddWeighted(Weight, ColumnPrint, TermIndex)
+                    CellWriter.WriteNumber(Weight, ColumnPrint, TermIndex)
                 End If
                 If MaxLabels > 0 Then
-                    CellWriter.AddWeighted(Alpha2, ColumnPrint, MaxLabels)
+                    CellWriter.WriteNumber(Alpha2, ColumnPrint, MaxLabels)
                 End If
                 If ParamsTotal > 0 Or ExtraCount > 0 Then
                     If ParamsTotal > 0 Then
-                        CellWriter.AddWeighted(InitialDamping, ColumnPrint, ParamsTotal)
+                        CellWriter.WriteNumber(InitialDamping, ColumnPrint, ParamsTotal)
                     End If
                     If ExtraCount > 0 Then
-                        CellWriter.AddWeighted(ErrorTerm, ColumnPrint, ExtraCount)
+                        CellWriter.WriteNumber(ErrorTerm, ColumnPrint, ExtraCount)
                     End If
                 End If
             Next

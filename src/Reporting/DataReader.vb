@@ -21,7 +21,7 @@ Module DataReader
     End Sub
 
     Sub StoreValue(ByVal value As Double, ByVal item As Integer, ByVal index As Integer, ByVal row As Integer, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        CellWriter.ConvertValue(value, item, index, row, counts, columns)
+        CellWriter.WriteStorageValue(value, item, index, row, counts, columns)
     End Sub
 
 End Module

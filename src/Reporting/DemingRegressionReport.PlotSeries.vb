@@ -202,27 +202,27 @@ Partial Friend NotInheritable Class DemingRegressionReport
                                 Case 1
                                     ' Values go back to the sheet row recorded for each point, so
                                     ' rows outside this group are not touched here.
-                                    CellWriter.AddWeighted(.YPred_Data(I2), .Row(I2), Storage.SV(I3).FCol)
+                                    CellWriter.WriteNumber(.YPred_Data(I2), .Row(I2), Storage.SV(I3).FCol)
                                 Case 2
-                                    CellWriter.AddWeighted(.YPredSE_Data(I2), .Row(I2), Storage.SV(I3).FCol)
+                                    CellWriter.WriteNumber(.YPredSE_Data(I2), .Row(I2), Storage.SV(I3).FCol)
                                 Case 3
-                                    CellWriter.AddWeighted(.YPredLCL_Data(I2), .Row(I2), Storage.SV(I3).FCol)
+                                    CellWriter.WriteNumber(.YPredLCL_Data(I2), .Row(I2), Storage.SV(I3).FCol)
                                 Case 4
-                                    CellWriter.AddWeighted(.YPredUCL_Data(I2), .Row(I2), Storage.SV(I3).FCol)
+                                    CellWriter.WriteNumber(.YPredUCL_Data(I2), .Row(I2), Storage.SV(I3).FCol)
                                 Case 5
-                                    CellWriter.AddWeighted(.Xhat(I2), .Row(I2), Storage.SV(I3).FCol)
+                                    CellWriter.WriteNumber(.Xhat(I2), .Row(I2), Storage.SV(I3).FCol)
                                 Case 6
-                                    CellWriter.AddWeighted(.Yhat(I2), .Row(I2), Storage.SV(I3).FCol)
+                                    CellWriter.WriteNumber(.Yhat(I2), .Row(I2), Storage.SV(I3).FCol)
                                 Case 7
-                                    CellWriter.AddWeighted(.XResid(I2), .Row(I2), Storage.SV(I3).FCol)
+                                    CellWriter.WriteNumber(.XResid(I2), .Row(I2), Storage.SV(I3).FCol)
                                 Case 8
-                                    CellWriter.AddWeighted(.YResid(I2), .Row(I2), Storage.SV(I3).FCol)
+                                    CellWriter.WriteNumber(.YResid(I2), .Row(I2), Storage.SV(I3).FCol)
                                 Case 9
-                                    CellWriter.AddWeighted(.RawYResid(I2), .Row(I2), Storage.SV(I3).FCol)
+                                    CellWriter.WriteNumber(.RawYResid(I2), .Row(I2), Storage.SV(I3).FCol)
                                 Case 10
-                                    CellWriter.AddWeighted(.WeightedResid(I2), .Row(I2), Storage.SV(I3).FCol)
+                                    CellWriter.WriteNumber(.WeightedResid(I2), .Row(I2), Storage.SV(I3).FCol)
                                 Case 11
-                                    CellWriter.AddWeighted(.Weights(I2), .Row(I2), Storage.SV(I3).FCol)
+                                    CellWriter.WriteNumber(.Weights(I2), .Row(I2), Storage.SV(I3).FCol)
                             End Select
                         End If
                     Next I3

@@ -99,7 +99,7 @@ Partial Friend NotInheritable Class ExperimentReport
             If (RowCounter Mod 20 = 0) Then
                ProgressReporter.DoEvents()
             End If
-            CellWriter.AddWeighted(Scores(RowCounter), OriginalIndex(RowCounter), LevelIndex)
+            CellWriter.WriteNumber(Scores(RowCounter), OriginalIndex(RowCounter), LevelIndex)
          Next RowCounter
          Level = 1
       End If

@@ -104,7 +104,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
 				' column.
 				If (ItemIndex <= NumCols) Then
 					If SelectionFlags(ColIndex) = 1 Then
-						Call CellWriter.AddWeighted(ScoreMatrix(ColIndex, ItemIndex), ColIndex, FactorsFull(ItemIndex).Var.VarNo)
+						Call CellWriter.WriteNumber(ScoreMatrix(ColIndex, ItemIndex), ColIndex, FactorsFull(ItemIndex).Var.VarNo)
 					Else
 						Call CellWriter.AddText("", ColIndex, FactorsFull(ItemIndex).Var.VarNo)
 					End If
@@ -113,7 +113,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
 			For ItemIndex = 1 To LabelWidth
 				If (ItemIndex <= NumCols) Then
 					If SelectionFlags(ColIndex) = 1 Then
-						Call CellWriter.AddWeighted(ScoreMatrix(ColIndex, ItemIndex + NumCols), ColIndex, FactorsAux(ItemIndex).Var.VarNo)
+						Call CellWriter.WriteNumber(ScoreMatrix(ColIndex, ItemIndex + NumCols), ColIndex, FactorsAux(ItemIndex).Var.VarNo)
 					Else
 						Call CellWriter.AddText("", ColIndex, FactorsAux(ItemIndex).Var.VarNo)
 					End If

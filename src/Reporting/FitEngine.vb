@@ -60,7 +60,7 @@ Friend NotInheritable Class FitEngine
                 counts(1) = 1
                 columns(1, 1) = output(1).Var.VarNo
                 For r As Integer = 0 To n - 1
-                    CellWriter.ApplyUpdate(scores(r), 1, 1, rowNumbers(r), counts, columns)
+                    CellWriter.WriteStorageValue(scores(r), 1, 1, rowNumbers(r), counts, columns)
                 Next r
             End If
 

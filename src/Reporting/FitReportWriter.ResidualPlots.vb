@@ -489,14 +489,14 @@ Partial Friend NotInheritable Class FitReportWriter
                     studentized = tranResid / stdErr
                 End If
                 If (fit.StoreResid > 0) Then
-                    Call CellWriter.AddWeighted(rawResid, fit.Row1, fit.StoreResid)
+                    Call CellWriter.WriteNumber(rawResid, fit.Row1, fit.StoreResid)
                 End If
                 If (fit.StoreYhat > 0) Then
-                    Call CellWriter.AddWeighted(predRaw, fit.Row1, fit.StoreYhat)
+                    Call CellWriter.WriteNumber(predRaw, fit.Row1, fit.StoreYhat)
                 End If
                 ' Column fit.StoreLCL receives the studentized residual computed above.
                 If (fit.StoreLCL > 0) Then
-                    Call CellWriter.AddWeighted(studentized, fit.Row1, fit.StoreLCL)
+                    Call CellWriter.WriteNumber(studentized, fit.Row1, fit.StoreLCL)
                 End If
             Next fit.Row1
         End If

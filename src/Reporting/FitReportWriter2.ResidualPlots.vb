@@ -515,10 +515,10 @@ Partial Friend NotInheritable Class FitReportWriter2
       For FitType2.Row1 = 1 To FitType2.FPT.NumObs
         ComputePredictionLimits(FitType2)
         If FitType2.StoreResid > 0 Then
-          CellWriter.AddWeighted(FitType2.ResidSng, FitType2.Row1, FitType2.StoreResid)
+          CellWriter.WriteNumber(FitType2.ResidSng, FitType2.Row1, FitType2.StoreResid)
         End If
         If FitType2.StoreYhat > 0 Then
-          CellWriter.AddWeighted(FitType2.YYHat, FitType2.Row1, FitType2.StoreYhat)
+          CellWriter.WriteNumber(FitType2.YYHat, FitType2.Row1, FitType2.StoreYhat)
         End If
       Next
     End If

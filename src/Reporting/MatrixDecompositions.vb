@@ -166,7 +166,7 @@ Namespace Reporting
             Dim value As Double
 
             ' Mode 2 writes the first n rows of scores, with n capped at NVars, through
-            ' ApplyUpdate with kind 2. Any other mode writes per-row scores.
+            ' WriteStorageValue with kind 2. Any other mode writes per-row scores.
             If mode = 2 Then
                 n = counts(2)
                 If n = 0 Then
@@ -179,7 +179,7 @@ Namespace Reporting
                 For i = 1 To n
                     For col = 1 To b.NVars
                         value = scores(i, col)
-                        CellWriter.ApplyUpdate(value, 2, col, i, counts, cells)
+                        CellWriter.WriteStorageValue(value, 2, col, i, counts, cells)
                     Next col
                 Next i
 
@@ -206,7 +206,7 @@ Namespace Reporting
                             For col = 1 To n
                                 score = SumScaledDeviation(b, col, x, means, sd, loadings)
                                 value = score
-                                CellWriter.ApplyUpdate(value, 1, col, rows(i).RowNumber, counts, cells)
+                                CellWriter.WriteStorageValue(value, 1, col, rows(i).RowNumber, counts, cells)
                             Next col
                         End If
                     End If

@@ -1083,7 +1083,7 @@ Namespace Reporting
                         ' missing after the values are written.
                         For y = 1 To a
                             Missing = -1.7E+308
-                            CellWriter.AddWeighted(Missing, y, PoolBase.Omega.Var.VarNo)
+                            CellWriter.WriteNumber(Missing, y, PoolBase.Omega.Var.VarNo)
                         Next y
                         For g = 1 To PoolBase.Ni
                             With PoolBase.Components(g)
@@ -1110,7 +1110,7 @@ Namespace Reporting
                                     End If
                                 End If
                             End With
-                            CellWriter.AddWeighted(x, g, PoolBase.Omega.Var.VarNo)
+                            CellWriter.WriteNumber(x, g, PoolBase.Omega.Var.VarNo)
                         Next g
                     End If
 

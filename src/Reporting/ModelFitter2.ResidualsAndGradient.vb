@@ -116,17 +116,17 @@ NotInheritable Partial Friend Class ModelFitter2
 			For ConfigFlag = 1 To FitParameters.FPT.NumObs
 				ComputeSeriesStep()
 				If ParamsRemoved > 0 Then
-					CellWriter.AddWeighted(SecondaryTolerance, ConfigFlag, ParamsRemoved)
+					CellWriter.WriteNumber(SecondaryTolerance, ConfigFlag, ParamsRemoved)
 				End If
 				If MaxRows > 0 Then
-					CellWriter.AddWeighted(TotalBoundary, ConfigFlag, MaxRows)
+					CellWriter.WriteNumber(TotalBoundary, ConfigFlag, MaxRows)
 				End If
 				If ColumnCountB > 0 Or SignalIndex > 0 Then
 					If ColumnCountB > 0 Then
-						CellWriter.AddWeighted(LambdaInit, ConfigFlag, ColumnCountB)
+						CellWriter.WriteNumber(LambdaInit, ConfigFlag, ColumnCountB)
 					End If
 					If SignalIndex > 0 Then
-						CellWriter.AddWeighted(ErrorAdjust, ConfigFlag, SignalIndex)
+						CellWriter.WriteNumber(ErrorAdjust, ConfigFlag, SignalIndex)
 					End If
 				End If
 			Next

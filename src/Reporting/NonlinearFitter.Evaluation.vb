@@ -236,16 +236,16 @@ Partial Friend NotInheritable Class NonlinearFitter
                     End If
                 End If
                 If (SpareCounter16 > 0) Then
-                    CellWriter.AddWeighted(UpperLimit, ObservationIndex, SpareCounter16)
+                    CellWriter.WriteNumber(UpperLimit, ObservationIndex, SpareCounter16)
                 End If
                 If (SpareCounter17 > 0) Then
-                    CellWriter.AddWeighted(LowerLimit, ObservationIndex, SpareCounter17)
+                    CellWriter.WriteNumber(LowerLimit, ObservationIndex, SpareCounter17)
                 End If
                 If (SpareCounter18 > 0) Then
-                    CellWriter.AddWeighted(YValues(ObservationIndex), ObservationIndex, SpareCounter18)
+                    CellWriter.WriteNumber(YValues(ObservationIndex), ObservationIndex, SpareCounter18)
                 End If
                 If (SpareCounter19 > 0) Then
-                    CellWriter.AddWeighted(SecondaryValues(ObservationIndex), ObservationIndex, SpareCounter19)
+                    CellWriter.WriteNumber(SecondaryValues(ObservationIndex), ObservationIndex, SpareCounter19)
                 End If
             Next ObservationIndex
         End If

@@ -82,19 +82,19 @@ Partial Friend NotInheritable Class RegressionEngine
                 If ObsIndex Mod 100 = 0 Then ProgressReporter.DoEvents()
 
                 If Group2 > 0 Then
-                    CellWriter.AddWeighted(Offset2, ObsOrder(ObsIndex), Group2)
+                    CellWriter.WriteNumber(Offset2, ObsOrder(ObsIndex), Group2)
                 End If
 
                 If Level > 0 Then
-                    CellWriter.AddWeighted(Kappa, ObsOrder(ObsIndex), Level)
+                    CellWriter.WriteNumber(Kappa, ObsOrder(ObsIndex), Level)
                 End If
 
                 If Slot > 0 Or Bucket > 0 Then
                     If Slot > 0 Then
-                        CellWriter.AddWeighted(Limit, ObsOrder(ObsIndex), Slot)
+                        CellWriter.WriteNumber(Limit, ObsOrder(ObsIndex), Slot)
                     End If
                     If Bucket > 0 Then
-                        CellWriter.AddWeighted(Bias, ObsOrder(ObsIndex), Bucket)
+                        CellWriter.WriteNumber(Bias, ObsOrder(ObsIndex), Bucket)
                     End If
                 End If
             Next ObsIndex

@@ -79,17 +79,17 @@ Partial Friend NotInheritable Class RegressionReport2
                     If _analysis.S.SV(_currentIndex).Active = 1 Then
                         Select Case _currentIndex
                             Case 1
-                                CellWriter.AddWeighted(_currentRow.Pred.Predicted, _rowUsedValue, _analysis.S.SV(_currentIndex).FCol)
+                                CellWriter.WriteNumber(_currentRow.Pred.Predicted, _rowUsedValue, _analysis.S.SV(_currentIndex).FCol)
                             Case 2
-                                CellWriter.AddWeighted(_currentRow.Pred.Residual, _rowUsedValue, _analysis.S.SV(_currentIndex).FCol)
+                                CellWriter.WriteNumber(_currentRow.Pred.Residual, _rowUsedValue, _analysis.S.SV(_currentIndex).FCol)
                             Case 4
-                                CellWriter.AddWeighted(_currentRow.Pred.MeanLimits.Lower, _rowUsedValue, _analysis.S.SV(_currentIndex).FCol)
+                                CellWriter.WriteNumber(_currentRow.Pred.MeanLimits.Lower, _rowUsedValue, _analysis.S.SV(_currentIndex).FCol)
                             Case 5
-                                CellWriter.AddWeighted(_currentRow.Pred.MeanLimits.Upper, _rowUsedValue, _analysis.S.SV(_currentIndex).FCol)
+                                CellWriter.WriteNumber(_currentRow.Pred.MeanLimits.Upper, _rowUsedValue, _analysis.S.SV(_currentIndex).FCol)
                             Case 7
-                                CellWriter.AddWeighted(_currentRow.Pred.PredLimits.Lower, _rowUsedValue, _analysis.S.SV(_currentIndex).FCol)
+                                CellWriter.WriteNumber(_currentRow.Pred.PredLimits.Lower, _rowUsedValue, _analysis.S.SV(_currentIndex).FCol)
                             Case 8
-                                CellWriter.AddWeighted(_currentRow.Pred.PredLimits.Upper, _rowUsedValue, _analysis.S.SV(_currentIndex).FCol)
+                                CellWriter.WriteNumber(_currentRow.Pred.PredLimits.Upper, _rowUsedValue, _analysis.S.SV(_currentIndex).FCol)
                         End Select '_currentIndex
                     End If
                 Next _currentIndex
@@ -104,7 +104,7 @@ Partial Friend NotInheritable Class RegressionReport2
             If _analysis.S.SV(17).Active = 1 Then
                 For _currentIndex = 1 To _analysis.NAX + Math.Abs(_analysis.Mdl.Intercept)
                     For _innerIndex = 1 To _analysis.NAX + Math.Abs(_analysis.Mdl.Intercept)
-                        CellWriter.AddWeighted(_analysis.Mat.XXI(_currentIndex, _innerIndex), _innerIndex, _analysis.S.SV(17).FCol + _currentIndex - 1)
+                        CellWriter.WriteNumber(_analysis.Mat.XXI(_currentIndex, _innerIndex), _innerIndex, _analysis.S.SV(17).FCol + _currentIndex - 1)
                     Next _innerIndex
                 Next _currentIndex
             End If 'S.SV(17).Active
@@ -114,10 +114,10 @@ Partial Friend NotInheritable Class RegressionReport2
                         ' A negative MSE writes the missing marker instead of a variance.
                         If _analysis.MSE >= 0.0 Then
                             Dim VarBk As Double = _analysis.Mat.XXI(_currentIndex, _innerIndex) * _analysis.MSE
-                            CellWriter.AddWeighted(VarBk, _innerIndex, _analysis.S.SV(18).FCol + _currentIndex - 1)
+                            CellWriter.WriteNumber(VarBk, _innerIndex, _analysis.S.SV(18).FCol + _currentIndex - 1)
                         Else
                             Dim VarBk As Double = -1.7E+308
-                            CellWriter.AddWeighted(VarBk, _innerIndex, _analysis.S.SV(18).FCol + _currentIndex - 1)
+                            CellWriter.WriteNumber(VarBk, _innerIndex, _analysis.S.SV(18).FCol + _currentIndex - 1)
                         End If 'MSE >= 0.0
                     Next _innerIndex
                 Next _currentIndex

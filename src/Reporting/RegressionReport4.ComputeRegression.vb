@@ -116,58 +116,58 @@ Partial Friend NotInheritable Class RegressionReport4
                     If _regression.S.SV(VariableIndex).Active = 1 Then
                         Select Case VariableIndex
                             Case 1
-                                CellWriter.AddWeighted(CurrentRow.Predicted, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
+                                CellWriter.WriteNumber(CurrentRow.Predicted, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
                             Case 2
-                                CellWriter.AddWeighted(CurrentRow.PredictedInterval.StdError, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
+                                CellWriter.WriteNumber(CurrentRow.PredictedInterval.StdError, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
                             Case 3
-                                CellWriter.AddWeighted(CurrentRow.PredictedInterval.Lower, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
+                                CellWriter.WriteNumber(CurrentRow.PredictedInterval.Lower, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
                             Case 4
-                                CellWriter.AddWeighted(CurrentRow.PredictedInterval.Upper, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
+                                CellWriter.WriteNumber(CurrentRow.PredictedInterval.Upper, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
                             Case 5
-                                CellWriter.AddWeighted(CurrentRow.MeanInterval.StdError, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
+                                CellWriter.WriteNumber(CurrentRow.MeanInterval.StdError, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
                             Case 6
-                                CellWriter.AddWeighted(CurrentRow.MeanInterval.Lower, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
+                                CellWriter.WriteNumber(CurrentRow.MeanInterval.Lower, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
                             Case 7
-                                CellWriter.AddWeighted(CurrentRow.MeanInterval.Upper, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
+                                CellWriter.WriteNumber(CurrentRow.MeanInterval.Upper, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
                             Case 8
-                                CellWriter.AddWeighted(CurrentRow.AdjustedPrediction, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
+                                CellWriter.WriteNumber(CurrentRow.AdjustedPrediction, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
                             Case 9
-                                CellWriter.AddWeighted(CurrentRow.PredictionBand.Lower, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
+                                CellWriter.WriteNumber(CurrentRow.PredictionBand.Lower, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
                             Case 10
-                                CellWriter.AddWeighted(CurrentRow.PredictionBand.Upper, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
+                                CellWriter.WriteNumber(CurrentRow.PredictionBand.Upper, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
                             Case 11
-                                CellWriter.AddWeighted(CurrentRow.ConfidenceBand.Lower, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
+                                CellWriter.WriteNumber(CurrentRow.ConfidenceBand.Lower, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
                             Case 12
-                                CellWriter.AddWeighted(CurrentRow.ConfidenceBand.Upper, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
+                                CellWriter.WriteNumber(CurrentRow.ConfidenceBand.Upper, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
                             Case 13
-                                CellWriter.AddWeighted(CurrentRow.Residual, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
+                                CellWriter.WriteNumber(CurrentRow.Residual, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
                             Case 14
-                                CellWriter.AddWeighted(CurrentRow.RStudent, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
+                                CellWriter.WriteNumber(CurrentRow.RStudent, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
                             Case 15
-                                CellWriter.AddWeighted(CurrentRow.Leverage, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
+                                CellWriter.WriteNumber(CurrentRow.Leverage, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
                             Case 16
-                                CellWriter.AddWeighted(CurrentRow.CooksD, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
+                                CellWriter.WriteNumber(CurrentRow.CooksD, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
                             Case 17
-                                CellWriter.AddWeighted(CurrentRow.Dffits, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
+                                CellWriter.WriteNumber(CurrentRow.Dffits, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
                             Case 18
                                 ' With an intercept, two DfBetas go to FCol and LCol. Without one,
                                 ' only the slope term DfBetas(1) is written.
                                 If _regression.NoInt = 0 Then
-                                    CellWriter.AddWeighted(CurrentRow.DfBetas(0), _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
-                                    CellWriter.AddWeighted(CurrentRow.DfBetas(1), _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).LCol)
+                                    CellWriter.WriteNumber(CurrentRow.DfBetas(0), _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
+                                    CellWriter.WriteNumber(CurrentRow.DfBetas(1), _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).LCol)
                                 Else
-                                    CellWriter.AddWeighted(CurrentRow.DfBetas(1), _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
+                                    CellWriter.WriteNumber(CurrentRow.DfBetas(1), _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
                                 End If
                             Case 19
-                                CellWriter.AddWeighted(CurrentRow.CovRatio, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
+                                CellWriter.WriteNumber(CurrentRow.CovRatio, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
                             Case 20
-                                CellWriter.AddWeighted(CurrentRow.StudentizedResidual, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
+                                CellWriter.WriteNumber(CurrentRow.StudentizedResidual, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
                             Case 21
-                                CellWriter.AddWeighted(CurrentRow.CalibrationInterval.StdError, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
+                                CellWriter.WriteNumber(CurrentRow.CalibrationInterval.StdError, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
                             Case 22
-                                CellWriter.AddWeighted(CurrentRow.CalibrationInterval.Lower, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
+                                CellWriter.WriteNumber(CurrentRow.CalibrationInterval.Lower, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
                             Case 23
-                                CellWriter.AddWeighted(CurrentRow.CalibrationInterval.Upper, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
+                                CellWriter.WriteNumber(CurrentRow.CalibrationInterval.Upper, _regression.RowUsed(SampleCount), _regression.S.SV(VariableIndex).FCol)
                             Case 24
                                 'Loess values are stored below.
                             Case Else
@@ -198,7 +198,7 @@ Partial Friend NotInheritable Class RegressionReport4
                 If CurrentRow.X <> -1.7E+308 Then
                     _regression.Loess.X = CurrentRow.X
                     Dim ResultPoint As Double = IndexHelper.EvaluateLoess(_regression.Loess, XValues, YVector)
-                    CellWriter.AddWeighted(ResultPoint, _regression.RowUsed(SampleCount), _regression.S.SV(24).FCol)
+                    CellWriter.WriteNumber(ResultPoint, _regression.RowUsed(SampleCount), _regression.S.SV(24).FCol)
                 End If
             Next SampleCount
         End If

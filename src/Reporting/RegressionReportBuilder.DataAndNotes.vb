@@ -175,8 +175,8 @@ Partial Friend NotInheritable Class RegressionReportBuilder
                 ' ResidualFlag -1 writes the predicted value to output 1 and the residual to
                 ' output 2 for this row.
                 If ResidualFlag = -1 Then
-                    CellWriter.ConvertValue(WeightedSum, 1, OutputDecimals, ReportRow, ExtraIndexes, IndexGrid)
-                    CellWriter.ConvertValue(Residuals(CurrentRow), 2, OutputDecimals, ReportRow, ExtraIndexes, IndexGrid)
+                    CellWriter.WriteStorageValue(WeightedSum, 1, OutputDecimals, ReportRow, ExtraIndexes, IndexGrid)
+                    CellWriter.WriteStorageValue(Residuals(CurrentRow), 2, OutputDecimals, ReportRow, ExtraIndexes, IndexGrid)
                 End If
             End If
         Next CurrentRow

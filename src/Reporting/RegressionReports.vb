@@ -577,11 +577,11 @@ Module RegressionReports
                     For u = 1 To GP(e).NumObs
                         With GP(e).D(u)
                             Call GroupUpdater.PredictAtRow(u, gf, GP(e), PVT)
-                            If (gf.StoreResid > 0) Then Call CellWriter.AddWeighted(PVT.Resid, .Row, gf.StoreResid)
-                            If (gf.StoreYhat > 0) Then Call CellWriter.AddWeighted(PVT.Yhat, .Row, gf.StoreYhat)
+                            If (gf.StoreResid > 0) Then Call CellWriter.WriteNumber(PVT.Resid, .Row, gf.StoreResid)
+                            If (gf.StoreYhat > 0) Then Call CellWriter.WriteNumber(PVT.Yhat, .Row, gf.StoreYhat)
                             If gf.StoreLCL > 0 Or gf.StoreUCL > 0 Then
-                                If gf.StoreLCL > 0 Then Call CellWriter.AddWeighted(PVT.LCL, .Row, gf.StoreLCL)
-                                If gf.StoreUCL > 0 Then Call CellWriter.AddWeighted(PVT.UCL, .Row, gf.StoreUCL)
+                                If gf.StoreLCL > 0 Then Call CellWriter.WriteNumber(PVT.LCL, .Row, gf.StoreLCL)
+                                If gf.StoreUCL > 0 Then Call CellWriter.WriteNumber(PVT.UCL, .Row, gf.StoreUCL)
                             End If
                         End With
                     Next u

@@ -186,47 +186,47 @@ Namespace Reporting
                         If _regressionResult.S.SV(_rowIndex).Active = 1 Then
                             Select Case _rowIndex
                                 Case 1
-                                    CellWriter.AddWeighted(_currentRecord.Pred.Predicted, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRecord.Pred.Predicted, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
                                 Case 2
-                                    CellWriter.AddWeighted(_currentRecord.Pred.Resid, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRecord.Pred.Resid, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
                                 Case 3
-                                    CellWriter.AddWeighted(_currentRecord.Pred.MeanLimits.SE, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRecord.Pred.MeanLimits.SE, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
                                 Case 4
-                                    CellWriter.AddWeighted(_currentRecord.Pred.MeanLimits.Lower, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRecord.Pred.MeanLimits.Lower, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
                                 Case 5
-                                    CellWriter.AddWeighted(_currentRecord.Pred.MeanLimits.Upper, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRecord.Pred.MeanLimits.Upper, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
                                 Case 6
-                                    CellWriter.AddWeighted(_currentRecord.Pred.PredLimits.SE, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRecord.Pred.PredLimits.SE, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
                                 Case 7
-                                    CellWriter.AddWeighted(_currentRecord.Pred.PredLimits.Lower, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRecord.Pred.PredLimits.Lower, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
                                 Case 8
-                                    CellWriter.AddWeighted(_currentRecord.Pred.PredLimits.Upper, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRecord.Pred.PredLimits.Upper, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
                                 Case 9
-                                    CellWriter.AddWeighted(_currentRecord.Pred.RStudent, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRecord.Pred.RStudent, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
                                 Case 10
-                                    CellWriter.AddWeighted(_currentRecord.Pred.Leverage, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRecord.Pred.Leverage, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
                                 Case 11
-                                    CellWriter.AddWeighted(_currentRecord.Pred.CooksD, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRecord.Pred.CooksD, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
                                 Case 12
-                                    CellWriter.AddWeighted(_currentRecord.Pred.Dffits, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRecord.Pred.Dffits, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
                                 Case 13
-                                    CellWriter.AddWeighted(_currentRecord.Pred.CovRatio, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRecord.Pred.CovRatio, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
                                 Case 14
-                                    CellWriter.AddWeighted(_currentRecord.Pred.TolXi, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRecord.Pred.TolXi, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
                                 Case 15
-                                    If _regressionResult.Rob.Active <> 0 Then CellWriter.AddWeighted(_currentRecord.RobustWeight, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
+                                    If _regressionResult.Rob.Active <> 0 Then CellWriter.WriteNumber(_currentRecord.RobustWeight, _columnOffset, _regressionResult.S.SV(_rowIndex).FCol)
                                 Case 16
                                     ' The loop starts at NoInt, so the intercept's DFBETA is
                                     ' written only when there is an intercept. Subtracting NoInt
                                     ' keeps the first value at FCol.
                                     For _columnIndex = _regressionResult.Mdl.NoInt To _regressionResult.NAX
                                         _colorIndex = _regressionResult.i(_columnIndex)
-                                        CellWriter.AddWeighted(_currentRecord.Pred.DfBetas(_colorIndex), _columnOffset, _regressionResult.S.SV(_rowIndex).FCol + _columnIndex - _regressionResult.Mdl.NoInt)
+                                        CellWriter.WriteNumber(_currentRecord.Pred.DfBetas(_colorIndex), _columnOffset, _regressionResult.S.SV(_rowIndex).FCol + _columnIndex - _regressionResult.Mdl.NoInt)
                                     Next _columnIndex
                                 Case 19
                                     For _columnIndex = 1 To _regressionResult.NAX
                                         _colorIndex = _regressionResult.i(_columnIndex)
-                                        CellWriter.AddWeighted(_currentRecord.Observations.Xd(_colorIndex), _columnOffset, _regressionResult.S.SV(_rowIndex).FCol + _columnIndex - 1)
+                                        CellWriter.WriteNumber(_currentRecord.Observations.Xd(_colorIndex), _columnOffset, _regressionResult.S.SV(_rowIndex).FCol + _columnIndex - 1)
                                     Next _columnIndex
 
                             End Select
@@ -243,7 +243,7 @@ Namespace Reporting
                 If _regressionResult.S.SV(17).Active = 1 Then
                     For _rowIndex = 1 To _regressionResult.NAX + Abs(_regressionResult.Mdl.Intercept)
                         For _colorIndex = 1 To _regressionResult.NAX + Abs(_regressionResult.Mdl.Intercept)
-                            CellWriter.AddWeighted(_regressionResult.Mat.XXI(_rowIndex, _colorIndex), _colorIndex, _regressionResult.S.SV(17).FCol + _rowIndex - 1)
+                            CellWriter.WriteNumber(_regressionResult.Mat.XXI(_rowIndex, _colorIndex), _colorIndex, _regressionResult.S.SV(17).FCol + _rowIndex - 1)
                         Next _colorIndex
                     Next _rowIndex
                 End If
@@ -253,9 +253,9 @@ Namespace Reporting
                             ' A negative MSE writes the missing code instead of a scaled
                             ' covariance.
                             If _regressionResult.MSE >= 0 Then
-                                CellWriter.AddWeighted(_regressionResult.Mat.XXI(_rowIndex, _colorIndex) * _regressionResult.MSE, _colorIndex, _regressionResult.S.SV(18).FCol + _rowIndex - 1)
+                                CellWriter.WriteNumber(_regressionResult.Mat.XXI(_rowIndex, _colorIndex) * _regressionResult.MSE, _colorIndex, _regressionResult.S.SV(18).FCol + _rowIndex - 1)
                             Else
-                                CellWriter.AddWeighted(-1.7E+308, _colorIndex, _regressionResult.S.SV(18).FCol + _rowIndex - 1)
+                                CellWriter.WriteNumber(-1.7E+308, _colorIndex, _regressionResult.S.SV(18).FCol + _rowIndex - 1)
                             End If
                         Next _colorIndex
                     Next _rowIndex

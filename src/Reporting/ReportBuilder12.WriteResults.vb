@@ -64,7 +64,7 @@ Partial Friend NotInheritable Class ReportBuilder12
                             For _chartRows = 1 To _dataSet.SubRes.SV(_precisionDigits).NCols
                                 ' The Xd index is shifted by Intercept. With Intercept 1, column 1
                                 ' reads Xd(2).
-                                CellWriter.AddWeighted(.Xd(_chartRows + _dataSet.ReportData.Intercept),
+                                CellWriter.WriteNumber(.Xd(_chartRows + _dataSet.ReportData.Intercept),
                                     _obsIndex, _dataSet.SubRes.SV(_precisionDigits).FCol + _chartRows - 1)
                             Next
                         Case 2
@@ -80,75 +80,75 @@ Partial Friend NotInheritable Class ReportBuilder12
                             End If
                         Case 3
                             For _chartRows = 1 To _dataSet.SubRes.SV(_precisionDigits).NCols
-                                CellWriter.AddWeighted(.Pred(_chartRows).Value,
+                                CellWriter.WriteNumber(.Pred(_chartRows).Value,
                                     _obsIndex, _dataSet.SubRes.SV(_precisionDigits).FCol + _chartRows - 1)
                             Next
                         Case 4
                             For _chartRows = 1 To _dataSet.SubRes.SV(_precisionDigits).NCols
-                                CellWriter.AddWeighted(.Pred(_chartRows).Lower,
+                                CellWriter.WriteNumber(.Pred(_chartRows).Lower,
                                     _obsIndex, _dataSet.SubRes.SV(_precisionDigits).FCol + _chartRows - 1)
                             Next
                         Case 5
                             For _chartRows = 1 To _dataSet.SubRes.SV(_precisionDigits).NCols
-                                CellWriter.AddWeighted(.Pred(_chartRows).Upper,
+                                CellWriter.WriteNumber(.Pred(_chartRows).Upper,
                                     _obsIndex, _dataSet.SubRes.SV(_precisionDigits).FCol + _chartRows - 1)
                             Next
                         Case 6
                             For _chartRows = 1 To _dataSet.SubRes.SV(_precisionDigits).NCols
-                                CellWriter.AddWeighted(.Score(_chartRows).Value,
+                                CellWriter.WriteNumber(.Score(_chartRows).Value,
                                     _obsIndex, _dataSet.SubRes.SV(_precisionDigits).FCol + _chartRows - 1)
                             Next
                         Case 7
                             For _chartRows = 1 To _dataSet.SubRes.SV(_precisionDigits).NCols
-                                CellWriter.AddWeighted(.Score(_chartRows).Lower,
+                                CellWriter.WriteNumber(.Score(_chartRows).Lower,
                                     _obsIndex, _dataSet.SubRes.SV(_precisionDigits).FCol + _chartRows - 1)
                             Next
                         Case 8
                             For _chartRows = 1 To _dataSet.SubRes.SV(_precisionDigits).NCols
-                                CellWriter.AddWeighted(.Score(_chartRows).Upper,
+                                CellWriter.WriteNumber(.Score(_chartRows).Upper,
                                     _obsIndex, _dataSet.SubRes.SV(_precisionDigits).FCol + _chartRows - 1)
                             Next
                         Case 9
                             For _chartRows = 1 To _dataSet.SubRes.SV(_precisionDigits).NCols
-                                CellWriter.AddWeighted(.Resid(_chartRows),
+                                CellWriter.WriteNumber(.Resid(_chartRows),
                                     _obsIndex, _dataSet.SubRes.SV(_precisionDigits).FCol + _chartRows - 1)
                             Next
                         ' ResidD is a single value, so the same number is written to every one of
                         ' the NCols columns.
                         Case 10
                             For _chartRows = 1 To _dataSet.SubRes.SV(_precisionDigits).NCols
-                                CellWriter.AddWeighted(.ResidD,
+                                CellWriter.WriteNumber(.ResidD,
                                     _obsIndex, _dataSet.SubRes.SV(_precisionDigits).FCol + _chartRows - 1)
                             Next
                         Case 11
                             For _chartRows = 1 To _dataSet.SubRes.SV(_precisionDigits).NCols
-                                CellWriter.AddWeighted(.ResidP,
+                                CellWriter.WriteNumber(.ResidP,
                                     _obsIndex, _dataSet.SubRes.SV(_precisionDigits).FCol + _chartRows - 1)
                             Next
                         Case 12
                             For _chartRows = 1 To _dataSet.SubRes.SV(_precisionDigits).NCols
-                                CellWriter.AddWeighted(.Hat(_chartRows),
+                                CellWriter.WriteNumber(.Hat(_chartRows),
                                     _obsIndex, _dataSet.SubRes.SV(_precisionDigits).FCol + _chartRows - 1)
                             Next
 
                         Case 13
                             For _chartRows = 1 To _dataSet.SubRes.SV(_precisionDigits).NCols
-                                CellWriter.AddWeighted(.DFC(_chartRows),
+                                CellWriter.WriteNumber(.DFC(_chartRows),
                                     _obsIndex, _dataSet.SubRes.SV(_precisionDigits).FCol + _chartRows - 1)
                             Next
                         Case 14
                             For _chartRows = 1 To _dataSet.SubRes.SV(_precisionDigits).NCols
-                                CellWriter.AddWeighted(.DFCBar(_chartRows),
+                                CellWriter.WriteNumber(.DFCBar(_chartRows),
                                     _obsIndex, _dataSet.SubRes.SV(_precisionDigits).FCol + _chartRows - 1)
                             Next
                         Case 15
                             For _chartRows = 1 To _dataSet.SubRes.SV(_precisionDigits).NCols
-                                CellWriter.AddWeighted(.DFChi2(_chartRows),
+                                CellWriter.WriteNumber(.DFChi2(_chartRows),
                                     _obsIndex, _dataSet.SubRes.SV(_precisionDigits).FCol + _chartRows - 1)
                             Next
                         Case 16
                             For _chartRows = 1 To _dataSet.SubRes.SV(_precisionDigits).NCols
-                                CellWriter.AddWeighted(.DFDev(_chartRows),
+                                CellWriter.WriteNumber(.DFDev(_chartRows),
                                     _obsIndex, _dataSet.SubRes.SV(_precisionDigits).FCol + _chartRows - 1)
                             Next
 
@@ -166,7 +166,7 @@ Partial Friend NotInheritable Class ReportBuilder12
             For _obsIndex = 1 To _dataSet.NumSVR
                 For _chartRows = 1 To _dataSet.NumSVR
 
-                    CellWriter.AddWeighted(_subModel.Hessian(_obsIndex, _chartRows), _obsIndex, _
+                    CellWriter.WriteNumber(_subModel.Hessian(_obsIndex, _chartRows), _obsIndex, _
                             _dataSet.SubRes.SV(_precisionDigits).FCol + _chartRows - 1)
                 Next _chartRows
             Next _obsIndex

@@ -166,59 +166,59 @@ Partial Friend NotInheritable Class ReportBuilder13
                                         ' Targets is offset by Intercept so the intercept term is
                                         ' skipped. With NumXs = 4 and Intercept = 1, Targets(2..4)
                                         ' go to FCol..FCol+2.
-                                        CellWriter.AddWeighted(.Targets(DrawCount + Data.ModelType.Intercept), RowIndex, Data.Storage.SV(ColumnIndex).FCol + DrawCount - 1)
+                                        CellWriter.WriteNumber(.Targets(DrawCount + Data.ModelType.Intercept), RowIndex, Data.Storage.SV(ColumnIndex).FCol + DrawCount - 1)
                                     End With
                                 Next DrawCount
                             Case 2
                                 With GridRecords(RowIndex)
-                                    CellWriter.AddWeighted(.Leverage, RowIndex, Data.Storage.SV(ColumnIndex).FCol)
+                                    CellWriter.WriteNumber(.Leverage, RowIndex, Data.Storage.SV(ColumnIndex).FCol)
                                 End With
                             Case 3
                                 ' The value is written only when Steps, Rank and Flags are all
                                 ' zero; otherwise the missing-value marker is stored.
                                 If GridRecords(RowIndex).Steps = 0 And GridRecords(RowIndex).Rank = 0 And GridRecords(RowIndex).Flags = 0 Then
-                                    CellWriter.AddWeighted(GridRecords(RowIndex).Gradient, RowIndex, Data.Storage.SV(ColumnIndex).FCol)
+                                    CellWriter.WriteNumber(GridRecords(RowIndex).Gradient, RowIndex, Data.Storage.SV(ColumnIndex).FCol)
                                 Else
                                     cellValue = -1.7E+308
-                                    CellWriter.AddWeighted(cellValue, RowIndex, Data.Storage.SV(ColumnIndex).FCol)
+                                    CellWriter.WriteNumber(cellValue, RowIndex, Data.Storage.SV(ColumnIndex).FCol)
                                 End If
                             Case 4
-                                CellWriter.AddWeighted(LowerBound, RowIndex, Data.Storage.SV(ColumnIndex).FCol)
+                                CellWriter.WriteNumber(LowerBound, RowIndex, Data.Storage.SV(ColumnIndex).FCol)
                             Case 5
-                                CellWriter.AddWeighted(UpperBound, RowIndex, Data.Storage.SV(ColumnIndex).FCol)
+                                CellWriter.WriteNumber(UpperBound, RowIndex, Data.Storage.SV(ColumnIndex).FCol)
                             Case 6
-                                CellWriter.AddWeighted(_standardError, RowIndex, Data.Storage.SV(ColumnIndex).FCol)
+                                CellWriter.WriteNumber(_standardError, RowIndex, Data.Storage.SV(ColumnIndex).FCol)
                             Case 7
                                 If GridRecords(RowIndex).Steps = 0 And GridRecords(RowIndex).Rank = 0 And GridRecords(RowIndex).Flags = 0 Then
                                     cellValue = GridRecords(RowIndex).Tolerance * Data.Minimum
-                                    CellWriter.AddWeighted(cellValue, RowIndex, Data.Storage.SV(ColumnIndex).FCol)
+                                    CellWriter.WriteNumber(cellValue, RowIndex, Data.Storage.SV(ColumnIndex).FCol)
                                 Else
                                     cellValue = -1.7E+308
-                                    CellWriter.AddWeighted(cellValue, RowIndex, Data.Storage.SV(ColumnIndex).FCol)
+                                    CellWriter.WriteNumber(cellValue, RowIndex, Data.Storage.SV(ColumnIndex).FCol)
                                 End If
                             Case 8
                                 If GridRecords(RowIndex).Steps = 0 And GridRecords(RowIndex).Rank = 0 And GridRecords(RowIndex).Flags = 0 Then
-                                    CellWriter.AddWeighted(GridRecords(RowIndex).Dispersion, RowIndex, Data.Storage.SV(ColumnIndex).FCol)
+                                    CellWriter.WriteNumber(GridRecords(RowIndex).Dispersion, RowIndex, Data.Storage.SV(ColumnIndex).FCol)
                                 Else
                                     cellValue = -1.7E+308
-                                    CellWriter.AddWeighted(cellValue, RowIndex, Data.Storage.SV(ColumnIndex).FCol)
+                                    CellWriter.WriteNumber(cellValue, RowIndex, Data.Storage.SV(ColumnIndex).FCol)
                                 End If
                             Case 9
                                 If GridRecords(RowIndex).Steps = 0 And GridRecords(RowIndex).Rank = 0 And GridRecords(RowIndex).Flags = 0 Then
-                                    CellWriter.AddWeighted(Intercept, RowIndex, Data.Storage.SV(ColumnIndex).FCol)
+                                    CellWriter.WriteNumber(Intercept, RowIndex, Data.Storage.SV(ColumnIndex).FCol)
                                 Else
                                     cellValue = -1.7E+308
-                                    CellWriter.AddWeighted(cellValue, RowIndex, Data.Storage.SV(ColumnIndex).FCol)
+                                    CellWriter.WriteNumber(cellValue, RowIndex, Data.Storage.SV(ColumnIndex).FCol)
                                 End If
                             Case 10
                                 If GridRecords(RowIndex).Steps = 0 And GridRecords(RowIndex).Rank = 0 And GridRecords(RowIndex).Flags = 0 Then
-                                    CellWriter.AddWeighted(MinimumValue, RowIndex, Data.Storage.SV(ColumnIndex).FCol)
+                                    CellWriter.WriteNumber(MinimumValue, RowIndex, Data.Storage.SV(ColumnIndex).FCol)
                                 Else
                                     cellValue = -1.7E+308
-                                    CellWriter.AddWeighted(cellValue, RowIndex, Data.Storage.SV(ColumnIndex).FCol)
+                                    CellWriter.WriteNumber(cellValue, RowIndex, Data.Storage.SV(ColumnIndex).FCol)
                                 End If
                             Case 11
-                                CellWriter.AddWeighted(ExpectedPower, RowIndex, Data.Storage.SV(ColumnIndex).FCol)
+                                CellWriter.WriteNumber(ExpectedPower, RowIndex, Data.Storage.SV(ColumnIndex).FCol)
                         End Select
                     End If 'Active
                 Next ColumnIndex
@@ -232,7 +232,7 @@ Partial Friend NotInheritable Class ReportBuilder13
         If (Data.Storage.SV(ColumnIndex).NCols > 0) And (Data.Storage.SV(ColumnIndex).Active = 1) Then
             For RowIndex = 1 To Data.ModelType.NumXs
                 For DrawCount = 1 To Data.ModelType.NumXs
-                    CellWriter.AddWeighted(_subModel.XXI(RowIndex, DrawCount), RowIndex, Data.Storage.SV(ColumnIndex).FCol + DrawCount - 1)
+                    CellWriter.WriteNumber(_subModel.XXI(RowIndex, DrawCount), RowIndex, Data.Storage.SV(ColumnIndex).FCol + DrawCount - 1)
                 Next DrawCount
             Next RowIndex
         End If

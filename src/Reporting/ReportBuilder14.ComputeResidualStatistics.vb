@@ -155,47 +155,47 @@ Namespace Reporting
                         If _model.S.SV(_rowIndex).Active = 1 Then
                             Select Case _rowIndex
                                 Case 1
-                                    CellWriter.AddWeighted(_currentRow.Pred.Predicted, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRow.Pred.Predicted, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 2
-                                    CellWriter.AddWeighted(_currentRow.Pred.Residual, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRow.Pred.Residual, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 3
-                                    CellWriter.AddWeighted(_currentRow.Pred.MeanLimits.SE, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRow.Pred.MeanLimits.SE, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 4
-                                    CellWriter.AddWeighted(_currentRow.Pred.MeanLimits.Lower, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRow.Pred.MeanLimits.Lower, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 5
-                                    CellWriter.AddWeighted(_currentRow.Pred.MeanLimits.Upper, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRow.Pred.MeanLimits.Upper, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 6
-                                    CellWriter.AddWeighted(_currentRow.Pred.PredLimits.SE, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRow.Pred.PredLimits.SE, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 7
-                                    CellWriter.AddWeighted(_currentRow.Pred.PredLimits.Lower, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRow.Pred.PredLimits.Lower, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 8
-                                    CellWriter.AddWeighted(_currentRow.Pred.PredLimits.Upper, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRow.Pred.PredLimits.Upper, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 9
-                                    CellWriter.AddWeighted(_currentRow.Pred.StudentizedResid, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRow.Pred.StudentizedResid, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 10
-                                    CellWriter.AddWeighted(_currentRow.Pred.HatDiag, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRow.Pred.HatDiag, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 11
-                                    CellWriter.AddWeighted(_currentRow.Pred.CookD, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRow.Pred.CookD, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 12
-                                    CellWriter.AddWeighted(_currentRow.Pred.DfFits, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRow.Pred.DfFits, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 13
-                                    CellWriter.AddWeighted(_currentRow.Pred.RStudent, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRow.Pred.RStudent, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 14
-                                    CellWriter.AddWeighted(_currentRow.Pred.CovRatio, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRow.Pred.CovRatio, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 15
                                     If _model.Rob.Active = 0 Then Exit Select
-                                    CellWriter.AddWeighted(_currentRow.RobustWeight, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRow.RobustWeight, _precision, _model.S.SV(_rowIndex).FCol)
                                 Case 16 'dfbetas all
                                     ' Offsets from NoInt so the first DfBetas value always lands
                                     ' in FCol.
                                     For _startIndex = _model.Mdl.NoInt To _model.Nax
                                         _labelCount = _model.i(_startIndex)
-                                        CellWriter.AddWeighted(_currentRow.Pred.DfBetas(_labelCount), _precision, _model.S.SV(_rowIndex).FCol + _startIndex - _model.Mdl.NoInt)
+                                        CellWriter.WriteNumber(_currentRow.Pred.DfBetas(_labelCount), _precision, _model.S.SV(_rowIndex).FCol + _startIndex - _model.Mdl.NoInt)
                                     Next
                                 Case 19 'x matrix
                                     For _startIndex = 1 To _model.Nax
                                         _labelCount = _model.i(_startIndex)
-                                        CellWriter.AddWeighted(_currentRow.Data.Xd(_labelCount), _precision, _model.S.SV(_rowIndex).FCol + _startIndex - 1)
+                                        CellWriter.WriteNumber(_currentRow.Data.Xd(_labelCount), _precision, _model.S.SV(_rowIndex).FCol + _startIndex - 1)
                                     Next
                             End Select
                         End If
@@ -212,7 +212,7 @@ Namespace Reporting
                 If _model.S.SV(17).Active = 1 Then
                     For _rowIndex = 1 To _model.Nax + Math.Abs(_model.Mdl.Intercept)
                         For _labelCount = 1 To _model.Nax + Math.Abs(_model.Mdl.Intercept)
-                            CellWriter.AddWeighted(_model.Mat.XXI(_rowIndex, _labelCount), _labelCount, _model.S.SV(17).FCol + _rowIndex - 1)
+                            CellWriter.WriteNumber(_model.Mat.XXI(_rowIndex, _labelCount), _labelCount, _model.S.SV(17).FCol + _rowIndex - 1)
                         Next
                     Next
                 End If
@@ -223,9 +223,9 @@ Namespace Reporting
                             ' Each entry is XXI times Mse. A negative Mse writes the missing
                             ' marker instead.
                             If _model.Mse >= 0 Then
-                                CellWriter.AddWeighted(_model.Mat.XXI(_rowIndex, _labelCount) * _model.Mse, _labelCount, _model.S.SV(18).FCol + _rowIndex - 1)
+                                CellWriter.WriteNumber(_model.Mat.XXI(_rowIndex, _labelCount) * _model.Mse, _labelCount, _model.S.SV(18).FCol + _rowIndex - 1)
                             Else
-                                CellWriter.AddWeighted(-1.7E+308, _labelCount, _model.S.SV(18).FCol + _rowIndex - 1)
+                                CellWriter.WriteNumber(-1.7E+308, _labelCount, _model.S.SV(18).FCol + _rowIndex - 1)
                             End If
                         Next
                     Next

@@ -98,16 +98,16 @@ Partial Friend NotInheritable Class ReportBuilder19
                                     ' _catVarIndex is reused as the column offset. With FCol 50
                                     ' and NCols 3, the cells are 50, 51 and 52.
                                     For _catVarIndex = 1 To _analysisData.StoreVars.SV(_rowIndex2).NCols
-                                        CellWriter.AddWeighted(.Xd(_catVarIndex), _currentRow, _analysisData.StoreVars.SV(_rowIndex2).FCol + _catVarIndex - 1) 'matrix variables
+                                        CellWriter.WriteNumber(.Xd(_catVarIndex), _currentRow, _analysisData.StoreVars.SV(_rowIndex2).FCol + _catVarIndex - 1) 'matrix variables
                                     Next
                                 Case 2 'Xb
-                                    CellWriter.AddWeighted(.Xb, _currentRow, _analysisData.StoreVars.SV(_rowIndex2).FCol)
+                                    CellWriter.WriteNumber(.Xb, _currentRow, _analysisData.StoreVars.SV(_rowIndex2).FCol)
                                 Case 3 'ExpXB
-                                    CellWriter.AddWeighted(.ExpXB, _currentRow, _analysisData.StoreVars.SV(_rowIndex2).FCol)
+                                    CellWriter.WriteNumber(.ExpXB, _currentRow, _analysisData.StoreVars.SV(_rowIndex2).FCol)
                                 Case 4 'ExpXBR
-                                    CellWriter.AddWeighted(.ExpXBR, _currentRow, _analysisData.StoreVars.SV(_rowIndex2).FCol)
+                                    CellWriter.WriteNumber(.ExpXBR, _currentRow, _analysisData.StoreVars.SV(_rowIndex2).FCol)
                                 Case 5 'H0
-                                    CellWriter.AddWeighted(.H0, _currentRow, _analysisData.StoreVars.SV(_rowIndex2).FCol)
+                                    CellWriter.WriteNumber(.H0, _currentRow, _analysisData.StoreVars.SV(_rowIndex2).FCol)
                                 Case 6 'H0expXB
                                     ' -1.7E+308 is treated as a missing-value marker, so the
                                     ' product is computed only when both inputs are present.
@@ -116,9 +116,9 @@ Partial Friend NotInheritable Class ReportBuilder19
                                     Else
                                         _alphaLevel = -1.7E+308
                                     End If
-                                    CellWriter.AddWeighted(_alphaLevel, _currentRow, _analysisData.StoreVars.SV(_rowIndex2).FCol)
+                                    CellWriter.WriteNumber(_alphaLevel, _currentRow, _analysisData.StoreVars.SV(_rowIndex2).FCol)
                                 Case 7 'S0
-                                    CellWriter.AddWeighted(.S0, _currentRow, _analysisData.StoreVars.SV(_rowIndex2).FCol)
+                                    CellWriter.WriteNumber(.S0, _currentRow, _analysisData.StoreVars.SV(_rowIndex2).FCol)
                                 Case 8 'S0^expXB
                                     ' Survival is exp(-H0·expXB); e.g. H0 = 0.5 and ExpXB = 2 give
                                     ' exp(-1) ≈ 0.368. A missing input leaves the output missing.
@@ -135,31 +135,31 @@ Partial Friend NotInheritable Class ReportBuilder19
                                     Else
                                         _alphaLevel = -1.7E+308
                                     End If
-                                    CellWriter.AddWeighted(_alphaLevel, _currentRow, _analysisData.StoreVars.SV(_rowIndex2).FCol)
+                                    CellWriter.WriteNumber(_alphaLevel, _currentRow, _analysisData.StoreVars.SV(_rowIndex2).FCol)
                                 Case 9 'Residuals(C)
-                                    CellWriter.AddWeighted(.ResidC, _currentRow, _analysisData.StoreVars.SV(_rowIndex2).FCol)
+                                    CellWriter.WriteNumber(.ResidC, _currentRow, _analysisData.StoreVars.SV(_rowIndex2).FCol)
                                 Case 10 'Residuals(M)
-                                    CellWriter.AddWeighted(.ResidM, _currentRow, _analysisData.StoreVars.SV(_rowIndex2).FCol)
+                                    CellWriter.WriteNumber(.ResidM, _currentRow, _analysisData.StoreVars.SV(_rowIndex2).FCol)
                                 Case 11 'Residuals(M0)
-                                    CellWriter.AddWeighted(.ResidM0, _currentRow, _analysisData.StoreVars.SV(_rowIndex2).FCol)
+                                    CellWriter.WriteNumber(.ResidM0, _currentRow, _analysisData.StoreVars.SV(_rowIndex2).FCol)
                                 Case 12 'Residuals(D)
-                                    CellWriter.AddWeighted(.ResidD, _currentRow, _analysisData.StoreVars.SV(_rowIndex2).FCol)
+                                    CellWriter.WriteNumber(.ResidD, _currentRow, _analysisData.StoreVars.SV(_rowIndex2).FCol)
                                 Case 13 'Residuals(S)
                                     ' Score residuals are written only for rows with Censor = 1.
                                     ' The cells of other rows are not touched.
                                     If .Censor = 1 Then
                                         For _catVarIndex = 1 To _analysisData.StoreVars.SV(_rowIndex2).NCols
-                                            CellWriter.AddWeighted(.ResidS(_catVarIndex), _currentRow, _analysisData.StoreVars.SV(_rowIndex2).FCol + _catVarIndex - 1) 'matrix variables
+                                            CellWriter.WriteNumber(.ResidS(_catVarIndex), _currentRow, _analysisData.StoreVars.SV(_rowIndex2).FCol + _catVarIndex - 1) 'matrix variables
                                         Next
                                     End If
                                 Case 14 'Residuals(SS)
                                     If .Censor = 1 Then
                                         For _catVarIndex = 1 To _analysisData.StoreVars.SV(_rowIndex2).NCols
-                                            CellWriter.AddWeighted(.ResidSS(_catVarIndex), _currentRow, _analysisData.StoreVars.SV(_rowIndex2).FCol + _catVarIndex - 1) 'matrix variables
+                                            CellWriter.WriteNumber(.ResidSS(_catVarIndex), _currentRow, _analysisData.StoreVars.SV(_rowIndex2).FCol + _catVarIndex - 1) 'matrix variables
                                         Next
                                     End If
                                 Case 15 'Proportion Hazard Alpha
-                                    CellWriter.AddWeighted(.Alpha, _currentRow, _analysisData.StoreVars.SV(_rowIndex2).FCol)
+                                    CellWriter.WriteNumber(.Alpha, _currentRow, _analysisData.StoreVars.SV(_rowIndex2).FCol)
                             End Select
                         End If
                     Next

@@ -261,8 +261,8 @@ Partial Friend NotInheritable Class ReportBuilder20
         If _storageMode.NumSVC = 0 Then Exit Sub
         For i As Integer = 0 To _valueRows.Count - 1
             Dim mean As Double = _sampleValues(_valueGroups(i))
-            If _storageMode.SV(1).Active = 1 Then CellWriter.AddWeighted(_valueData(i) - mean, _valueRows(i), _storageMode.SV(1).FCol)
-            If _storageMode.NumSV >= 2 AndAlso _storageMode.SV(2).Active = 1 Then CellWriter.AddWeighted(mean, _valueRows(i), _storageMode.SV(2).FCol)
+            If _storageMode.SV(1).Active = 1 Then CellWriter.WriteNumber(_valueData(i) - mean, _valueRows(i), _storageMode.SV(1).FCol)
+            If _storageMode.NumSV >= 2 AndAlso _storageMode.SV(2).Active = 1 Then CellWriter.WriteNumber(mean, _valueRows(i), _storageMode.SV(2).FCol)
         Next
     End Sub
 

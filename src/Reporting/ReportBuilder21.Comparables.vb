@@ -62,16 +62,16 @@ Partial Friend NotInheritable Class ReportBuilder21
 				If _pageRange > 0 Then
 					Select Case ReportMode
 						Case 0
-							Call CellWriter.AddWeighted(.DistanceEucl, .Row, _pageRange)
+							Call CellWriter.WriteNumber(.DistanceEucl, .Row, _pageRange)
 						Case 1
 							scaledDistance = 100 * .DistanceMink
-							Call CellWriter.AddWeighted(scaledDistance, .Row, _pageRange)
+							Call CellWriter.WriteNumber(scaledDistance, .Row, _pageRange)
 						Case Else
 							If BaseValue > 0 Then
 								' This is a percentage score. A BaseValue of 4 and a distance of 1
 								' give 75.
 								scaledDistance = (BaseValue - .DistanceEucl) / BaseValue * 100
-								Call CellWriter.AddWeighted(scaledDistance, .Row, _pageRange)
+								Call CellWriter.WriteNumber(scaledDistance, .Row, _pageRange)
 							End If
 					End Select
 				End If
@@ -158,7 +158,7 @@ Partial Friend NotInheritable Class ReportBuilder21
 		_accumulatedValue = 0
 		For RowIndex = 1 To _groupIndex
 			If _printIndex > 0 Then
-				Call CellWriter.AddWeighted(Items(ItemIndexes(RowIndex)).SalePriceAdj(ColumnBase), Items(ItemIndexes(RowIndex)).Row, _printIndex)
+				Call CellWriter.WriteNumber(Items(ItemIndexes(RowIndex)).SalePriceAdj(ColumnBase), Items(ItemIndexes(RowIndex)).Row, _printIndex)
 			End If
 			' A strict comparison means ties keep the higher-ranked comp. _bestCompIndex is a rank
 			' position, not an item index.
@@ -168,7 +168,7 @@ Partial Friend NotInheritable Class ReportBuilder21
 			End If
 			If RowIndex <= _compCount Then
 				If _reportSummaryRows > 0 Then
-					Call CellWriter.AddWeighted(Items(ItemIndexes(RowIndex)).SalePriceAdj(ColumnBase), Items(ItemIndexes(RowIndex)).Row, _reportSummaryRows)
+					Call CellWriter.WriteNumber(Items(ItemIndexes(RowIndex)).SalePriceAdj(ColumnBase), Items(ItemIndexes(RowIndex)).Row, _reportSummaryRows)
 				End If
 				_jointRotations(3) = _jointRotations(3) + Items(ItemIndexes(RowIndex)).SalePriceAdj(ColumnBase)
 				If ReportMode = 0 Or ReportMode = 2 Then
@@ -188,7 +188,7 @@ Partial Friend NotInheritable Class ReportBuilder21
 		If _shearForce > 0 Then _jointRotations(4) = _jointRotations(4) / _shearForce
 
 
-		If _offsetX > 0 Then Call CellWriter.AddWeighted(_jointRotations(_reportMonth + 1), DataTypes(LabelIndex).Row, _offsetX)
+		If _offsetX > 0 Then Call CellWriter.WriteNumber(_jointRotations(_reportMonth + 1), DataTypes(LabelIndex).Row, _offsetX)
 	End Sub
 	
 	Private Sub BuildRuler()

@@ -139,46 +139,46 @@ Partial NotInheritable Class ReportBuilder22
                         ' row loop, not per row.
                         Select Case _rowIndex
                             Case 1
-                                CellWriter.AddWeighted(_currentObservation.Fit.Predicted, _displayMode, Results.S.SV(_rowIndex).FCol)
+                                CellWriter.WriteNumber(_currentObservation.Fit.Predicted, _displayMode, Results.S.SV(_rowIndex).FCol)
                             Case 2
-                                CellWriter.AddWeighted(_currentObservation.Fit.Residual, _displayMode, Results.S.SV(_rowIndex).FCol)
+                                CellWriter.WriteNumber(_currentObservation.Fit.Residual, _displayMode, Results.S.SV(_rowIndex).FCol)
                             Case 3
-                                CellWriter.AddWeighted(_currentObservation.Fit.Confidence.SE, _displayMode, Results.S.SV(_rowIndex).FCol)
+                                CellWriter.WriteNumber(_currentObservation.Fit.Confidence.SE, _displayMode, Results.S.SV(_rowIndex).FCol)
                             Case 4
-                                CellWriter.AddWeighted(_currentObservation.Fit.Confidence.Lower, _displayMode, Results.S.SV(_rowIndex).FCol)
+                                CellWriter.WriteNumber(_currentObservation.Fit.Confidence.Lower, _displayMode, Results.S.SV(_rowIndex).FCol)
                             Case 5
-                                CellWriter.AddWeighted(_currentObservation.Fit.Confidence.Upper, _displayMode, Results.S.SV(_rowIndex).FCol)
+                                CellWriter.WriteNumber(_currentObservation.Fit.Confidence.Upper, _displayMode, Results.S.SV(_rowIndex).FCol)
                             Case 6
-                                CellWriter.AddWeighted(_currentObservation.Fit.Prediction.SE, _displayMode, Results.S.SV(_rowIndex).FCol)
+                                CellWriter.WriteNumber(_currentObservation.Fit.Prediction.SE, _displayMode, Results.S.SV(_rowIndex).FCol)
                             Case 7
-                                CellWriter.AddWeighted(_currentObservation.Fit.Prediction.Lower, _displayMode, Results.S.SV(_rowIndex).FCol)
+                                CellWriter.WriteNumber(_currentObservation.Fit.Prediction.Lower, _displayMode, Results.S.SV(_rowIndex).FCol)
                             Case 8
-                                CellWriter.AddWeighted(_currentObservation.Fit.Prediction.Upper, _displayMode, Results.S.SV(_rowIndex).FCol)
+                                CellWriter.WriteNumber(_currentObservation.Fit.Prediction.Upper, _displayMode, Results.S.SV(_rowIndex).FCol)
                             Case 9
-                                CellWriter.AddWeighted(_currentObservation.Fit.StdResidual, _displayMode, Results.S.SV(_rowIndex).FCol)
+                                CellWriter.WriteNumber(_currentObservation.Fit.StdResidual, _displayMode, Results.S.SV(_rowIndex).FCol)
                             Case 10
-                                CellWriter.AddWeighted(_currentObservation.Fit.HatDiagonal, _displayMode, Results.S.SV(_rowIndex).FCol)
+                                CellWriter.WriteNumber(_currentObservation.Fit.HatDiagonal, _displayMode, Results.S.SV(_rowIndex).FCol)
                             Case 11
-                                CellWriter.AddWeighted(_currentObservation.Fit.RStudent, _displayMode, Results.S.SV(_rowIndex).FCol)
+                                CellWriter.WriteNumber(_currentObservation.Fit.RStudent, _displayMode, Results.S.SV(_rowIndex).FCol)
                             Case 12
-                                CellWriter.AddWeighted(_currentObservation.Fit.CooksD, _displayMode, Results.S.SV(_rowIndex).FCol)
+                                CellWriter.WriteNumber(_currentObservation.Fit.CooksD, _displayMode, Results.S.SV(_rowIndex).FCol)
                             Case 13
-                                CellWriter.AddWeighted(_currentObservation.Fit.Dffits, _displayMode, Results.S.SV(_rowIndex).FCol)
+                                CellWriter.WriteNumber(_currentObservation.Fit.Dffits, _displayMode, Results.S.SV(_rowIndex).FCol)
                             Case 14
-                                CellWriter.AddWeighted(_currentObservation.Fit.CovRatio, _displayMode, Results.S.SV(_rowIndex).FCol)
+                                CellWriter.WriteNumber(_currentObservation.Fit.CovRatio, _displayMode, Results.S.SV(_rowIndex).FCol)
                             Case 15
                                 If Results.Rob.Active <> 0 Then
-                                    CellWriter.AddWeighted(_currentObservation.RobustWeight, _displayMode, Results.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentObservation.RobustWeight, _displayMode, Results.S.SV(_rowIndex).FCol)
                                 End If
                             Case 16
                                 For _columnIndex = Results.Mdl.NoInt To Results.NAX
                                     _columnValue = Results.i(_columnIndex)
-                                    CellWriter.AddWeighted(_currentObservation.Fit.Dfbetas(_columnValue), _displayMode, Results.S.SV(_rowIndex).FCol + _columnIndex - Results.Mdl.NoInt)
+                                    CellWriter.WriteNumber(_currentObservation.Fit.Dfbetas(_columnValue), _displayMode, Results.S.SV(_rowIndex).FCol + _columnIndex - Results.Mdl.NoInt)
                                 Next
                             Case 19
                                 For _columnIndex = 1 To Results.NAX
                                     _columnValue = Results.i(_columnIndex)
-                                    CellWriter.AddWeighted(_currentObservation.Predictors.Xd(_columnValue), _displayMode, Results.S.SV(_rowIndex).FCol + _columnIndex - 1)
+                                    CellWriter.WriteNumber(_currentObservation.Predictors.Xd(_columnValue), _displayMode, Results.S.SV(_rowIndex).FCol + _columnIndex - 1)
                                 Next
                         End Select
                     End If
@@ -191,7 +191,7 @@ Partial NotInheritable Class ReportBuilder22
                 For _rowIndex = 1 To Results.NAX + Math.Abs(Results.Mdl.Intercept)
                     For _columnValue = 1 To Results.NAX + Math.Abs(Results.Mdl.Intercept)
                         ' Element (r, c) goes to sheet row c and column FCol + r - 1.
-                        CellWriter.AddWeighted(Results.Mat.XXI(_rowIndex, _columnValue), _columnValue, Results.S.SV(17).FCol + _rowIndex - 1)
+                        CellWriter.WriteNumber(Results.Mat.XXI(_rowIndex, _columnValue), _columnValue, Results.S.SV(17).FCol + _rowIndex - 1)
                     Next
                 Next
             End If
@@ -202,10 +202,10 @@ Partial NotInheritable Class ReportBuilder22
                         ' A negative MSE writes the missing sentinel in place of a scaled value.
                         If Results.MSE >= 0 Then
                             xi = Results.Mat.XXI(_rowIndex, _columnValue) * Results.MSE
-                            CellWriter.AddWeighted(xi, _columnValue, Results.S.SV(18).FCol + _rowIndex - 1)
+                            CellWriter.WriteNumber(xi, _columnValue, Results.S.SV(18).FCol + _rowIndex - 1)
                         Else
                             xi = -1.7E+308
-                            CellWriter.AddWeighted(xi, _columnValue, Results.S.SV(18).FCol + _rowIndex - 1)
+                            CellWriter.WriteNumber(xi, _columnValue, Results.S.SV(18).FCol + _rowIndex - 1)
                         End If
                     Next
                 Next

@@ -122,16 +122,16 @@ Partial Friend NotInheritable Class ReportBuilder23
                                     ' _colIndex is reused here as the column offset. Its count
                                     ' from the table is no longer needed at this point.
                                     For _colIndex = 1 To _analysis.Store.SV(_currentX).NCols
-                                        Call CellWriter.AddWeighted(.Xd(_colIndex), _rowIndex2, _analysis.Store.SV(_currentX).FCol + _colIndex - 1)
+                                        Call CellWriter.WriteNumber(.Xd(_colIndex), _rowIndex2, _analysis.Store.SV(_currentX).FCol + _colIndex - 1)
                                     Next _colIndex
                                 Case 2 ' Xb
-                                    Call CellWriter.AddWeighted(.Xb, _rowIndex2, _analysis.Store.SV(_currentX).FCol)
+                                    Call CellWriter.WriteNumber(.Xb, _rowIndex2, _analysis.Store.SV(_currentX).FCol)
                                 Case 3 ' ExpXb
-                                    Call CellWriter.AddWeighted(.ExpXB, _rowIndex2, _analysis.Store.SV(_currentX).FCol)
+                                    Call CellWriter.WriteNumber(.ExpXB, _rowIndex2, _analysis.Store.SV(_currentX).FCol)
                                 Case 4 ' ExpXbR
-                                    Call CellWriter.AddWeighted(.ExpXBR, _rowIndex2, _analysis.Store.SV(_currentX).FCol)
+                                    Call CellWriter.WriteNumber(.ExpXBR, _rowIndex2, _analysis.Store.SV(_currentX).FCol)
                                 Case 5 ' H0
-                                    Call CellWriter.AddWeighted(.H0, _rowIndex2, _analysis.Store.SV(_currentX).FCol)
+                                    Call CellWriter.WriteNumber(.H0, _rowIndex2, _analysis.Store.SV(_currentX).FCol)
                                 Case 6 ' H0*expxb
                                     ' -1.7E+308 marks a missing value. The product is formed only
                                     ' when both inputs are present; otherwise the marker itself is
@@ -142,9 +142,9 @@ Partial Friend NotInheritable Class ReportBuilder23
                                     Else
                                         _meanSurvival = -1.7E+308
                                     End If
-                                    Call CellWriter.AddWeighted(_meanSurvival, _rowIndex2, _analysis.Store.SV(_currentX).FCol)
+                                    Call CellWriter.WriteNumber(_meanSurvival, _rowIndex2, _analysis.Store.SV(_currentX).FCol)
                                 Case 7 ' S0
-                                    Call CellWriter.AddWeighted(.S0, _rowIndex2, _analysis.Store.SV(_currentX).FCol)
+                                    Call CellWriter.WriteNumber(.S0, _rowIndex2, _analysis.Store.SV(_currentX).FCol)
                                 Case 8 ' S0^expxb
                                     ' Same missing-value rule as the H0*ExpXB item, applied before
                                     ' the exponent is taken.
@@ -162,31 +162,31 @@ Partial Friend NotInheritable Class ReportBuilder23
                                     Else
                                         _meanSurvival = -1.7E+308
                                     End If
-                                    Call CellWriter.AddWeighted(_meanSurvival, _rowIndex2, _analysis.Store.SV(_currentX).FCol)
+                                    Call CellWriter.WriteNumber(_meanSurvival, _rowIndex2, _analysis.Store.SV(_currentX).FCol)
                                 Case 9 ' ResidC
-                                    Call CellWriter.AddWeighted(.ResidC, _rowIndex2, _analysis.Store.SV(_currentX).FCol)
+                                    Call CellWriter.WriteNumber(.ResidC, _rowIndex2, _analysis.Store.SV(_currentX).FCol)
                                 Case 10 ' ResidM
-                                    Call CellWriter.AddWeighted(.ResidM, _rowIndex2, _analysis.Store.SV(_currentX).FCol)
+                                    Call CellWriter.WriteNumber(.ResidM, _rowIndex2, _analysis.Store.SV(_currentX).FCol)
                                 Case 11 ' ResidM0
-                                    Call CellWriter.AddWeighted(.ResidM0, _rowIndex2, _analysis.Store.SV(_currentX).FCol)
+                                    Call CellWriter.WriteNumber(.ResidM0, _rowIndex2, _analysis.Store.SV(_currentX).FCol)
                                 Case 12 ' ResidD
-                                    Call CellWriter.AddWeighted(.ResidD, _rowIndex2, _analysis.Store.SV(_currentX).FCol)
+                                    Call CellWriter.WriteNumber(.ResidD, _rowIndex2, _analysis.Store.SV(_currentX).FCol)
                                 Case 13 ' ResidS
                                     ' Score residuals are written only for rows with Censor = 1;
                                     ' other rows leave these columns untouched.
                                     If .Censor = 1 Then
                                         For _colIndex = 1 To _analysis.Store.SV(_currentX).NCols
-                                            Call CellWriter.AddWeighted(.ResidS(_colIndex), _rowIndex2, _analysis.Store.SV(_currentX).FCol + _colIndex - 1)
+                                            Call CellWriter.WriteNumber(.ResidS(_colIndex), _rowIndex2, _analysis.Store.SV(_currentX).FCol + _colIndex - 1)
                                         Next _colIndex
                                     End If
                                 Case 14 ' ResidSS
                                     If .Censor = 1 Then
                                         For _colIndex = 1 To _analysis.Store.SV(_currentX).NCols
-                                            Call CellWriter.AddWeighted(.ResidSS(_colIndex), _rowIndex2, _analysis.Store.SV(_currentX).FCol + _colIndex - 1)
+                                            Call CellWriter.WriteNumber(.ResidSS(_colIndex), _rowIndex2, _analysis.Store.SV(_currentX).FCol + _colIndex - 1)
                                         Next _colIndex
                                     End If
                                 Case 15 ' Alpha
-                                    Call CellWriter.AddWeighted(.Alpha, _rowIndex2, _analysis.Store.SV(_currentX).FCol)
+                                    Call CellWriter.WriteNumber(.Alpha, _rowIndex2, _analysis.Store.SV(_currentX).FCol)
 
                             End Select
                         End If

@@ -143,35 +143,35 @@ Partial Friend NotInheritable Class ReportBuilder24
                 For _rowIndex = 1 To _modelResults.S.NumSV
                     If _modelResults.S.SV(_rowIndex).Active = 1 Then
                         Select Case _rowIndex
-                            Case 1 : CellWriter.AddWeighted(_currentObs.Pred.Y, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
-                            Case 2 : CellWriter.AddWeighted(_currentObs.Pred.Resid, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
-                            Case 3 : CellWriter.AddWeighted(_currentObs.Pred.MeanLimits.SE, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
-                            Case 4 : CellWriter.AddWeighted(_currentObs.Pred.MeanLimits.Lower, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
-                            Case 5 : CellWriter.AddWeighted(_currentObs.Pred.MeanLimits.Upper, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
-                            Case 6 : CellWriter.AddWeighted(_currentObs.Pred.PredLimits.SE, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
-                            Case 7 : CellWriter.AddWeighted(_currentObs.Pred.PredLimits.Lower, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
-                            Case 8 : CellWriter.AddWeighted(_currentObs.Pred.PredLimits.Upper, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
-                            Case 9 : CellWriter.AddWeighted(_currentObs.Pred.DiffP, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
-                            Case 10 : CellWriter.AddWeighted(_currentObs.Pred.Hat, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
-                            Case 11 : CellWriter.AddWeighted(_currentObs.Pred.DiffB, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
-                            Case 12 : CellWriter.AddWeighted(_currentObs.Pred.DiffY, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
-                            Case 13 : CellWriter.AddWeighted(_currentObs.Pred.CooksD, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
-                            Case 14 : CellWriter.AddWeighted(_currentObs.Pred.CovRatio, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 1 : CellWriter.WriteNumber(_currentObs.Pred.Y, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 2 : CellWriter.WriteNumber(_currentObs.Pred.Resid, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 3 : CellWriter.WriteNumber(_currentObs.Pred.MeanLimits.SE, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 4 : CellWriter.WriteNumber(_currentObs.Pred.MeanLimits.Lower, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 5 : CellWriter.WriteNumber(_currentObs.Pred.MeanLimits.Upper, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 6 : CellWriter.WriteNumber(_currentObs.Pred.PredLimits.SE, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 7 : CellWriter.WriteNumber(_currentObs.Pred.PredLimits.Lower, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 8 : CellWriter.WriteNumber(_currentObs.Pred.PredLimits.Upper, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 9 : CellWriter.WriteNumber(_currentObs.Pred.DiffP, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 10 : CellWriter.WriteNumber(_currentObs.Pred.Hat, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 11 : CellWriter.WriteNumber(_currentObs.Pred.DiffB, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 12 : CellWriter.WriteNumber(_currentObs.Pred.DiffY, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 13 : CellWriter.WriteNumber(_currentObs.Pred.CooksD, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                            Case 14 : CellWriter.WriteNumber(_currentObs.Pred.CovRatio, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
                             Case 15
                                 If _modelResults.Rob.Active <> 0 Then
-                                    CellWriter.AddWeighted(_currentObs.RobPredSE, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentObs.RobPredSE, _cursorIndex, _modelResults.S.SV(_rowIndex).FCol)
                                 End If
                             Case 16
                                 ' One column per term, starting at FCol. When the intercept is
                                 ' kept (NoInt=0), term 0 goes in FCol itself.
                                 For _firstIndex = _modelResults.Mdl.NoInt To _modelResults.Nax
                                     _labelDecimals = _modelResults.i(_firstIndex)
-                                    CellWriter.AddWeighted(_currentObs.Pred.DfBetas(_labelDecimals), _cursorIndex, _modelResults.S.SV(_rowIndex).FCol + _firstIndex - _modelResults.Mdl.NoInt)
+                                    CellWriter.WriteNumber(_currentObs.Pred.DfBetas(_labelDecimals), _cursorIndex, _modelResults.S.SV(_rowIndex).FCol + _firstIndex - _modelResults.Mdl.NoInt)
                                 Next _firstIndex
                             Case 19
                                 For _firstIndex = 1 To _modelResults.Nax
                                     _labelDecimals = _modelResults.i(_firstIndex)
-                                    CellWriter.AddWeighted(_currentObs.Predictors.Xd(_labelDecimals), _cursorIndex, _modelResults.S.SV(_rowIndex).FCol + _firstIndex - 1)
+                                    CellWriter.WriteNumber(_currentObs.Predictors.Xd(_labelDecimals), _cursorIndex, _modelResults.S.SV(_rowIndex).FCol + _firstIndex - 1)
                                 Next _firstIndex
                         End Select
                     End If
@@ -191,7 +191,7 @@ Partial Friend NotInheritable Class ReportBuilder24
             If _modelResults.S.SV(17).Active = 1 Then
                 For _rowIndex = 1 To _modelResults.Nax + System.Math.Abs(_modelResults.Mdl.Intercept)
                     For _labelDecimals = 1 To _modelResults.Nax + System.Math.Abs(_modelResults.Mdl.Intercept)
-                        CellWriter.AddWeighted(_modelResults.Mat.XXI(_rowIndex, _labelDecimals), _labelDecimals, _modelResults.S.SV(17).FCol + _rowIndex - 1)
+                        CellWriter.WriteNumber(_modelResults.Mat.XXI(_rowIndex, _labelDecimals), _labelDecimals, _modelResults.S.SV(17).FCol + _rowIndex - 1)
                     Next _labelDecimals
                 Next _rowIndex
             End If
@@ -203,10 +203,10 @@ Partial Friend NotInheritable Class ReportBuilder24
                         ' A negative MSE writes the missing marker instead of a scaled matrix.
                         If _modelResults.Mse >= 0 Then
                             CCol = _modelResults.Mat.XXI(_rowIndex, _labelDecimals) * _modelResults.Mse
-                            CellWriter.AddWeighted(CCol, _labelDecimals, _modelResults.S.SV(18).FCol + _rowIndex - 1)
+                            CellWriter.WriteNumber(CCol, _labelDecimals, _modelResults.S.SV(18).FCol + _rowIndex - 1)
                         Else
                             CCol = -1.7E+308
-                            CellWriter.AddWeighted(CCol, _labelDecimals, _modelResults.S.SV(18).FCol + _rowIndex - 1)
+                            CellWriter.WriteNumber(CCol, _labelDecimals, _modelResults.S.SV(18).FCol + _rowIndex - 1)
                         End If
                     Next _labelDecimals
                 Next _rowIndex

@@ -178,11 +178,11 @@ Partial Friend NotInheritable Class ReportBuilder25
 
             ' A column index of zero or below means that column is not written.
             If _startIndex > 0 Then
-                CellWriter.AddWeighted(_minDeviation, Math.Abs(_settings.RowList(_sectionIndex)), _startIndex)
+                CellWriter.WriteNumber(_minDeviation, Math.Abs(_settings.RowList(_sectionIndex)), _startIndex)
             End If
 
             If _endIndex > 0 Then
-                CellWriter.AddWeighted(_maxDeviation, Math.Abs(_settings.RowList(_sectionIndex)), _endIndex)
+                CellWriter.WriteNumber(_maxDeviation, Math.Abs(_settings.RowList(_sectionIndex)), _endIndex)
             End If
 
             If _iterationLimit > 0 Then
@@ -192,7 +192,7 @@ Partial Friend NotInheritable Class ReportBuilder25
                     CellWriter.WriteText("", Math.Abs(_settings.RowList(_sectionIndex)), _iterationLimit)
                 Else
                     ' Ratio is upper over the sum, e.g. lower 2 and upper 6 give 6 / 8 = 0.75.
-                    CellWriter.AddWeighted(_maxDeviation / (_minDeviation + _maxDeviation), Math.Abs(_settings.RowList(_sectionIndex)), _iterationLimit)
+                    CellWriter.WriteNumber(_maxDeviation / (_minDeviation + _maxDeviation), Math.Abs(_settings.RowList(_sectionIndex)), _iterationLimit)
                 End If
             End If
 

@@ -230,66 +230,66 @@ Partial Friend NotInheritable Class ReportBuilder5
 
                             Case 1
 
-                                CellWriter.AddWeighted(_currentRow.Diag.Predicted, _sectionCount2, _model.S.SV(_rowIndex).FCol)
+                                CellWriter.WriteNumber(_currentRow.Diag.Predicted, _sectionCount2, _model.S.SV(_rowIndex).FCol)
 
                             Case 2
 
-                                CellWriter.AddWeighted(_currentRow.Diag.Residual, _sectionCount2, _model.S.SV(_rowIndex).FCol)
+                                CellWriter.WriteNumber(_currentRow.Diag.Residual, _sectionCount2, _model.S.SV(_rowIndex).FCol)
 
                             Case 3
 
-                                CellWriter.AddWeighted(_currentRow.Diag.MeanCI.SE, _sectionCount2, _model.S.SV(_rowIndex).FCol)
+                                CellWriter.WriteNumber(_currentRow.Diag.MeanCI.SE, _sectionCount2, _model.S.SV(_rowIndex).FCol)
 
                             Case 4
 
-                                CellWriter.AddWeighted(_currentRow.Diag.MeanCI.Lower, _sectionCount2, _model.S.SV(_rowIndex).FCol)
+                                CellWriter.WriteNumber(_currentRow.Diag.MeanCI.Lower, _sectionCount2, _model.S.SV(_rowIndex).FCol)
 
                             Case 5
 
-                                CellWriter.AddWeighted(_currentRow.Diag.MeanCI.Upper, _sectionCount2, _model.S.SV(_rowIndex).FCol)
+                                CellWriter.WriteNumber(_currentRow.Diag.MeanCI.Upper, _sectionCount2, _model.S.SV(_rowIndex).FCol)
 
                             Case 6
 
-                                CellWriter.AddWeighted(_currentRow.Diag.PredCI.SE, _sectionCount2, _model.S.SV(_rowIndex).FCol)
+                                CellWriter.WriteNumber(_currentRow.Diag.PredCI.SE, _sectionCount2, _model.S.SV(_rowIndex).FCol)
 
                             Case 7
 
-                                CellWriter.AddWeighted(_currentRow.Diag.PredCI.Lower, _sectionCount2, _model.S.SV(_rowIndex).FCol)
+                                CellWriter.WriteNumber(_currentRow.Diag.PredCI.Lower, _sectionCount2, _model.S.SV(_rowIndex).FCol)
 
                             Case 8
 
-                                CellWriter.AddWeighted(_currentRow.Diag.PredCI.Upper, _sectionCount2, _model.S.SV(_rowIndex).FCol)
+                                CellWriter.WriteNumber(_currentRow.Diag.PredCI.Upper, _sectionCount2, _model.S.SV(_rowIndex).FCol)
 
                             Case 9
 
-                                CellWriter.AddWeighted(_currentRow.Diag.StudentResid, _sectionCount2, _model.S.SV(_rowIndex).FCol)
+                                CellWriter.WriteNumber(_currentRow.Diag.StudentResid, _sectionCount2, _model.S.SV(_rowIndex).FCol)
 
                             Case 10
 
-                                CellWriter.AddWeighted(_currentRow.Diag.Hat, _sectionCount2, _model.S.SV(_rowIndex).FCol)
+                                CellWriter.WriteNumber(_currentRow.Diag.Hat, _sectionCount2, _model.S.SV(_rowIndex).FCol)
 
                             Case 11
 
-                                CellWriter.AddWeighted(_currentRow.Diag.RStudent, _sectionCount2, _model.S.SV(_rowIndex).FCol)
+                                CellWriter.WriteNumber(_currentRow.Diag.RStudent, _sectionCount2, _model.S.SV(_rowIndex).FCol)
 
                             Case 12
 
-                                CellWriter.AddWeighted(_currentRow.Diag.CovRatio, _sectionCount2, _model.S.SV(_rowIndex).FCol)
+                                CellWriter.WriteNumber(_currentRow.Diag.CovRatio, _sectionCount2, _model.S.SV(_rowIndex).FCol)
 
                             Case 13
 
-                                CellWriter.AddWeighted(_currentRow.Diag.DFFits, _sectionCount2, _model.S.SV(_rowIndex).FCol)
+                                CellWriter.WriteNumber(_currentRow.Diag.DFFits, _sectionCount2, _model.S.SV(_rowIndex).FCol)
 
                             Case 14
 
-                                CellWriter.AddWeighted(_currentRow.Diag.CookD, _sectionCount2, _model.S.SV(_rowIndex).FCol)
+                                CellWriter.WriteNumber(_currentRow.Diag.CookD, _sectionCount2, _model.S.SV(_rowIndex).FCol)
 
                             Case 15
 
 
                                 If _model.Rob.Active <> 0 Then
 
-                                    CellWriter.AddWeighted(_currentRow.RobustWeight, _sectionCount2, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRow.RobustWeight, _sectionCount2, _model.S.SV(_rowIndex).FCol)
 
                                 End If
 
@@ -301,7 +301,7 @@ Partial Friend NotInheritable Class ReportBuilder5
 
                                     ' The column offset subtracts NoInt, so the first term written
                                     ' always lands in FCol.
-                                    CellWriter.AddWeighted(_currentRow.Diag.DFBet(_markerSize), _sectionCount2, _model.S.SV(_rowIndex).FCol + _colorIndex - _model.Mdl.NoInt)
+                                    CellWriter.WriteNumber(_currentRow.Diag.DFBet(_markerSize), _sectionCount2, _model.S.SV(_rowIndex).FCol + _colorIndex - _model.Mdl.NoInt)
 
                                 Next _colorIndex
 
@@ -309,7 +309,7 @@ Partial Friend NotInheritable Class ReportBuilder5
 
                                 For _colorIndex = 1 To _model.NAX
                                     _markerSize = _model.i(_colorIndex)
-                                    CellWriter.AddWeighted(_currentRow.Observation.Xd(_markerSize), _sectionCount2, _model.S.SV(_rowIndex).FCol + _colorIndex - 1)
+                                    CellWriter.WriteNumber(_currentRow.Observation.Xd(_markerSize), _sectionCount2, _model.S.SV(_rowIndex).FCol + _colorIndex - 1)
 
                                 Next _colorIndex
 
@@ -334,7 +334,7 @@ Partial Friend NotInheritable Class ReportBuilder5
 
                     For _markerSize = 1 To _model.NAX + Math.Abs(_model.Mdl.Intercept)
 
-                        CellWriter.AddWeighted(_model.Mat.XXI(_rowIndex, _markerSize), _markerSize, _model.S.SV(17).FCol + _rowIndex - 1)
+                        CellWriter.WriteNumber(_model.Mat.XXI(_rowIndex, _markerSize), _markerSize, _model.S.SV(17).FCol + _rowIndex - 1)
 
                     Next _markerSize
 
@@ -350,11 +350,11 @@ Partial Friend NotInheritable Class ReportBuilder5
 
                         If _model.MSE >= 0 Then
 
-                            CellWriter.AddWeighted((_model.Mat.XXI(_rowIndex, _markerSize)) * _model.MSE, _markerSize, _model.S.SV(18).FCol + _rowIndex - 1)
+                            CellWriter.WriteNumber((_model.Mat.XXI(_rowIndex, _markerSize)) * _model.MSE, _markerSize, _model.S.SV(18).FCol + _rowIndex - 1)
 
                         Else
 
-                            CellWriter.AddWeighted(-1.7E+308, _markerSize, _model.S.SV(18).FCol + _rowIndex - 1)
+                            CellWriter.WriteNumber(-1.7E+308, _markerSize, _model.S.SV(18).FCol + _rowIndex - 1)
 
                         End If
 

@@ -148,48 +148,48 @@ Namespace Reporting
                         If _regressionModel.S.SV(_termIndex).Active = 1 Then
                             Select Case _termIndex
                                 Case 1
-                                    CellWriter.AddWeighted(_currentObservation.Pred.Predicted, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.WriteNumber(_currentObservation.Pred.Predicted, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 2
-                                    CellWriter.AddWeighted(_currentObservation.Pred.Residual, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.WriteNumber(_currentObservation.Pred.Residual, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 3
-                                    CellWriter.AddWeighted(_currentObservation.Pred.MeanLimits.SE, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.WriteNumber(_currentObservation.Pred.MeanLimits.SE, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 4
-                                    CellWriter.AddWeighted(_currentObservation.Pred.MeanLimits.Lower, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.WriteNumber(_currentObservation.Pred.MeanLimits.Lower, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 5
-                                    CellWriter.AddWeighted(_currentObservation.Pred.MeanLimits.Upper, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.WriteNumber(_currentObservation.Pred.MeanLimits.Upper, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 6
-                                    CellWriter.AddWeighted(_currentObservation.Pred.PredLimits.SE, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.WriteNumber(_currentObservation.Pred.PredLimits.SE, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 7
-                                    CellWriter.AddWeighted(_currentObservation.Pred.PredLimits.Lower, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.WriteNumber(_currentObservation.Pred.PredLimits.Lower, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 8
-                                    CellWriter.AddWeighted(_currentObservation.Pred.PredLimits.Upper, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.WriteNumber(_currentObservation.Pred.PredLimits.Upper, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 9
-                                    CellWriter.AddWeighted(_currentObservation.Pred.StandardizedResidual, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.WriteNumber(_currentObservation.Pred.StandardizedResidual, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 10
-                                    CellWriter.AddWeighted(_currentObservation.Pred.Leverage, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.WriteNumber(_currentObservation.Pred.Leverage, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 11
-                                    CellWriter.AddWeighted(_currentObservation.Pred.RStudent, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.WriteNumber(_currentObservation.Pred.RStudent, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 12
-                                    CellWriter.AddWeighted(_currentObservation.Pred.CooksD, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.WriteNumber(_currentObservation.Pred.CooksD, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 13
-                                    CellWriter.AddWeighted(_currentObservation.Pred.Dffits, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.WriteNumber(_currentObservation.Pred.Dffits, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 14
-                                    CellWriter.AddWeighted(_currentObservation.Pred.CovRatio, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.WriteNumber(_currentObservation.Pred.CovRatio, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 15
                                     If _regressionModel.Rob.Active <> 0 Then
-                                        CellWriter.AddWeighted(_currentObservation.RobustWeight, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                        CellWriter.WriteNumber(_currentObservation.RobustWeight, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
                                     End If
                                 Case 16
                                     ' Starting at NoInt includes term 0 when NoInt is 0.
                                     ' Subtracting NoInt keeps the first value in column FCol.
                                     For _columnIndex = _regressionModel.Mdl.NoInt To _regressionModel.NAX
                                         _labelOffset = _regressionModel.i(_columnIndex)
-                                        CellWriter.AddWeighted(_currentObservation.Pred.DfBetas(_labelOffset), _responseCount, _regressionModel.S.SV(_termIndex).FCol + _columnIndex - _regressionModel.Mdl.NoInt)
+                                        CellWriter.WriteNumber(_currentObservation.Pred.DfBetas(_labelOffset), _responseCount, _regressionModel.S.SV(_termIndex).FCol + _columnIndex - _regressionModel.Mdl.NoInt)
                                     Next
                                 Case 19
                                     For _columnIndex = 1 To _regressionModel.NAX
                                         _labelOffset = _regressionModel.i(_columnIndex)
-                                        CellWriter.AddWeighted(_currentObservation.Inputs.Xd(_labelOffset), _responseCount, _regressionModel.S.SV(_termIndex).FCol + _columnIndex - 1)
+                                        CellWriter.WriteNumber(_currentObservation.Inputs.Xd(_labelOffset), _responseCount, _regressionModel.S.SV(_termIndex).FCol + _columnIndex - 1)
                                     Next
                             End Select
                         End If
@@ -205,7 +205,7 @@ Namespace Reporting
                     ' is present.
                     For _termIndex = 1 To _regressionModel.NAX + Math.Abs(_regressionModel.Mdl.Intercept)
                         For _labelOffset = 1 To _regressionModel.NAX + Math.Abs(_regressionModel.Mdl.Intercept)
-                            CellWriter.AddWeighted(_regressionModel.Mat.XXI(_termIndex, _labelOffset), _labelOffset, _regressionModel.S.SV(17).FCol + _termIndex - 1)
+                            CellWriter.WriteNumber(_regressionModel.Mat.XXI(_termIndex, _labelOffset), _labelOffset, _regressionModel.S.SV(17).FCol + _termIndex - 1)
                         Next
                     Next
                 End If
@@ -215,9 +215,9 @@ Namespace Reporting
                             ' Covariance is XXI scaled by MSE. A negative MSE writes the missing
                             ' sentinel into every cell instead.
                             If _regressionModel.MSE >= 0 Then
-                                CellWriter.AddWeighted(_regressionModel.Mat.XXI(_termIndex, _labelOffset) * _regressionModel.MSE, _labelOffset, _regressionModel.S.SV(18).FCol + _termIndex - 1)
+                                CellWriter.WriteNumber(_regressionModel.Mat.XXI(_termIndex, _labelOffset) * _regressionModel.MSE, _labelOffset, _regressionModel.S.SV(18).FCol + _termIndex - 1)
                             Else
-                                CellWriter.AddWeighted(-1.7E+308, _labelOffset, _regressionModel.S.SV(18).FCol + _termIndex - 1)
+                                CellWriter.WriteNumber(-1.7E+308, _labelOffset, _regressionModel.S.SV(18).FCol + _termIndex - 1)
                             End If
                         Next
                     Next

@@ -98,58 +98,58 @@ Partial Friend NotInheritable Class ReportBuilder8
                     If (_regression.S.SV(_rowIndex2).Active = 1) Then
                         Select Case _rowIndex2
                             Case 1
-                                CellWriter.AddWeighted(_currentRow.Predicted, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
+                                CellWriter.WriteNumber(_currentRow.Predicted, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
                             Case 2
-                                CellWriter.AddWeighted(_currentRow.MeanLimits.StdError, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
+                                CellWriter.WriteNumber(_currentRow.MeanLimits.StdError, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
                             Case 3
-                                CellWriter.AddWeighted(_currentRow.MeanLimits.Lower, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
+                                CellWriter.WriteNumber(_currentRow.MeanLimits.Lower, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
                             Case 4
-                                CellWriter.AddWeighted(_currentRow.MeanLimits.Upper, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
+                                CellWriter.WriteNumber(_currentRow.MeanLimits.Upper, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
                             Case 5
-                                CellWriter.AddWeighted(_currentRow.PredictionLimits.StdError, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
+                                CellWriter.WriteNumber(_currentRow.PredictionLimits.StdError, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
                             Case 6
-                                CellWriter.AddWeighted(_currentRow.PredictionLimits.Lower, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
+                                CellWriter.WriteNumber(_currentRow.PredictionLimits.Lower, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
                             Case 7
-                                CellWriter.AddWeighted(_currentRow.PredictionLimits.Upper, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
+                                CellWriter.WriteNumber(_currentRow.PredictionLimits.Upper, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
                             Case 8
-                                CellWriter.AddWeighted(_currentRow.BandStdError, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
+                                CellWriter.WriteNumber(_currentRow.BandStdError, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
                             Case 9
-                                CellWriter.AddWeighted(_currentRow.MeanBand.Lower, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
+                                CellWriter.WriteNumber(_currentRow.MeanBand.Lower, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
                             Case 10
-                                CellWriter.AddWeighted(_currentRow.MeanBand.Upper, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
+                                CellWriter.WriteNumber(_currentRow.MeanBand.Upper, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
                             Case 11
-                                CellWriter.AddWeighted(_currentRow.PredictionBand.Lower, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
+                                CellWriter.WriteNumber(_currentRow.PredictionBand.Lower, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
                             Case 12
-                                CellWriter.AddWeighted(_currentRow.PredictionBand.Upper, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
+                                CellWriter.WriteNumber(_currentRow.PredictionBand.Upper, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
                             Case 13
-                                CellWriter.AddWeighted(_currentRow.Residual, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
+                                CellWriter.WriteNumber(_currentRow.Residual, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
                             Case 14
-                                CellWriter.AddWeighted(_currentRow.RStudent, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
+                                CellWriter.WriteNumber(_currentRow.RStudent, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
                             Case 15
-                                CellWriter.AddWeighted(_currentRow.Hat, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
+                                CellWriter.WriteNumber(_currentRow.Hat, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
                             Case 16
-                                CellWriter.AddWeighted(_currentRow.CooksD, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
+                                CellWriter.WriteNumber(_currentRow.CooksD, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
                             Case 17
-                                CellWriter.AddWeighted(_currentRow.Dffits, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
+                                CellWriter.WriteNumber(_currentRow.Dffits, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
                             Case 18
                                 ' With an intercept, both DFBETAS go to FCol and LCol. Without
                                 ' one, only the slope term is written.
                                 If (_regression.NoInt = 0) Then
-                                    CellWriter.AddWeighted(_currentRow.Dfbetas(0), _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
-                                    CellWriter.AddWeighted(_currentRow.Dfbetas(1), _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).LCol)
+                                    CellWriter.WriteNumber(_currentRow.Dfbetas(0), _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
+                                    CellWriter.WriteNumber(_currentRow.Dfbetas(1), _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).LCol)
                                 Else
-                                    CellWriter.AddWeighted(_currentRow.Dfbetas(1), _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
+                                    CellWriter.WriteNumber(_currentRow.Dfbetas(1), _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
                                 End If
                             Case 19
-                                CellWriter.AddWeighted(_currentRow.CovRatio, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
+                                CellWriter.WriteNumber(_currentRow.CovRatio, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
                             Case 20
-                                CellWriter.AddWeighted(_currentRow.InversePrediction, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
+                                CellWriter.WriteNumber(_currentRow.InversePrediction, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
                             Case 21
-                                CellWriter.AddWeighted(_currentRow.InverseLimits.StdError, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
+                                CellWriter.WriteNumber(_currentRow.InverseLimits.StdError, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
                             Case 22
-                                CellWriter.AddWeighted(_currentRow.InverseLimits.Lower, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
+                                CellWriter.WriteNumber(_currentRow.InverseLimits.Lower, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
                             Case 23
-                                CellWriter.AddWeighted(_currentRow.InverseLimits.Upper, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
+                                CellWriter.WriteNumber(_currentRow.InverseLimits.Upper, _regression.RowUsed(_sortCount), _regression.S.SV(_rowIndex2).FCol)
                         End Select
                     End If
                 Next _rowIndex2
@@ -175,7 +175,7 @@ Partial Friend NotInheritable Class ReportBuilder8
                     Dim loessValue As Double = IndexHelper.EvaluateLoess(_regression.Loess, DataY, DataRanks)
                     ' This writes to column SV(24) whenever loess is enabled, without checking
                     ' that entry's Active flag.
-                    CellWriter.AddWeighted(loessValue, _regression.RowUsed(_sortCount), _regression.S.SV(24).FCol)
+                    CellWriter.WriteNumber(loessValue, _regression.RowUsed(_sortCount), _regression.S.SV(24).FCol)
                 End If
             Next _sortCount
         End If

@@ -114,57 +114,57 @@ Partial Friend NotInheritable Class ReportWriter
 										' The index is shifted by Intercept so an intercept term
 										' is not written; set 1 has NumXs - Intercept columns
 										' starting at FCol.
-										CellWriter.AddWeighted(.Targets(ColumnIndex + _model.ModelType.Intercept), RowIndex, _model.Storage.SV(ActiveIndex).FCol + ColumnIndex - 1)
+										CellWriter.WriteNumber(.Targets(ColumnIndex + _model.ModelType.Intercept), RowIndex, _model.Storage.SV(ActiveIndex).FCol + ColumnIndex - 1)
 									Next
 								Case 2
-									CellWriter.AddWeighted(.Leverage, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
+									CellWriter.WriteNumber(.Leverage, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
 								Case 3
 									' Sets 3, 7, 8, 9 and 10 are written only when Steps, Rank and
 									' Flags are all zero; otherwise the cell gets the no-value
 									' marker.
 									If .Steps = 0 And .Rank = 0 And .Flags = 0 Then
-										CellWriter.AddWeighted(.Gradient, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
+										CellWriter.WriteNumber(.Gradient, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
 									Else
 										value = -1.7E+308
-										CellWriter.AddWeighted(value, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
+										CellWriter.WriteNumber(value, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
 									End If
 								Case 4
-									CellWriter.AddWeighted(LowerLimit, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
+									CellWriter.WriteNumber(LowerLimit, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
 								Case 5
-									CellWriter.AddWeighted(UpperLimit, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
+									CellWriter.WriteNumber(UpperLimit, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
 								Case 6
-									CellWriter.AddWeighted(Root, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
+									CellWriter.WriteNumber(Root, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
 								Case 7
 									If .Steps = 0 And .Rank = 0 And .Flags = 0 Then
 										If .Tolerance <> -1.7E+308 Then value = .Tolerance * _model.Minimum Else value = -1.7E+308
-										CellWriter.AddWeighted(value, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
+										CellWriter.WriteNumber(value, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
 									Else
 										value = -1.7E+308
-										CellWriter.AddWeighted(value, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
+										CellWriter.WriteNumber(value, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
 									End If
 								Case 8
 									If .Steps = 0 And .Rank = 0 And .Flags = 0 Then
-										CellWriter.AddWeighted(.Dispersion, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
+										CellWriter.WriteNumber(.Dispersion, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
 									Else
 										value = -1.7E+308
-										CellWriter.AddWeighted(value, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
+										CellWriter.WriteNumber(value, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
 									End If
 								Case 9
 									If .Steps = 0 And .Rank = 0 And .Flags = 0 Then
-										CellWriter.AddWeighted(LowerBound, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
+										CellWriter.WriteNumber(LowerBound, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
 									Else
 										value = -1.7E+308
-										CellWriter.AddWeighted(value, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
+										CellWriter.WriteNumber(value, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
 									End If
 								Case 10
 									If .Steps = 0 And .Rank = 0 And .Flags = 0 Then
-										CellWriter.AddWeighted(Ratio, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
+										CellWriter.WriteNumber(Ratio, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
 									Else
 										value = -1.7E+308
-										CellWriter.AddWeighted(value, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
+										CellWriter.WriteNumber(value, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
 									End If
 								Case 11
-									CellWriter.AddWeighted(ScaledProduct, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
+									CellWriter.WriteNumber(ScaledProduct, RowIndex, _model.Storage.SV(ActiveIndex).FCol)
 							End Select
 						End If
 					Next
@@ -176,7 +176,7 @@ Partial Friend NotInheritable Class ReportWriter
 			' Here RowIndex is a matrix row, not a data row.
 			For RowIndex = 1 To _model.ModelType.NumXs
 				For ColumnIndex = 1 To _model.ModelType.NumXs
-					CellWriter.AddWeighted(_subModel.XXI(RowIndex, ColumnIndex), RowIndex, _model.Storage.SV(ActiveIndex).FCol + ColumnIndex - 1)
+					CellWriter.WriteNumber(_subModel.XXI(RowIndex, ColumnIndex), RowIndex, _model.Storage.SV(ActiveIndex).FCol + ColumnIndex - 1)
 				Next
 			Next
 		End If

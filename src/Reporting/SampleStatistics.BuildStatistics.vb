@@ -21,7 +21,7 @@ Namespace Reporting
                     NextPos = NextPos + 4
                     FileGet(_fileNumber, Configuration.Value)
                     NextPos = NextPos + 8
-                    CellWriter.AddWeighted(Configuration.Value, Configuration.ItemIndex, Configuration.VarIndex)
+                    CellWriter.WriteNumber(Configuration.Value, Configuration.ItemIndex, Configuration.VarIndex)
                 Next
                 FileClose(_fileNumber)
                 FileHelper.DeleteFile(Note02)

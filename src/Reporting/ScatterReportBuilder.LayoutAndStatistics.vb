@@ -145,11 +145,11 @@ Partial Friend NotInheritable Class ScatterReportBuilder
 
             ' A column index of zero or below means that column is not written.
             If GroupSize > 0 Then
-                CellWriter.AddWeighted(LowerLimit, Math.Abs(ChartDataSource.RowList(SectionIndex)), GroupSize)
+                CellWriter.WriteNumber(LowerLimit, Math.Abs(ChartDataSource.RowList(SectionIndex)), GroupSize)
             End If
 
             If ErrorCode > 0 Then
-                CellWriter.AddWeighted(UpperLimit, Math.Abs(ChartDataSource.RowList(SectionIndex)), ErrorCode)
+                CellWriter.WriteNumber(UpperLimit, Math.Abs(ChartDataSource.RowList(SectionIndex)), ErrorCode)
             End If
 
             If LastColumn > 0 Then
@@ -159,7 +159,7 @@ Partial Friend NotInheritable Class ScatterReportBuilder
                     CellWriter.WriteText("", Math.Abs(ChartDataSource.RowList(SectionIndex)), LastColumn)
                 Else
                     ' Ratio is upper over the sum, e.g. lower 2 and upper 6 give 6 / 8 = 0.75.
-                    CellWriter.AddWeighted(UpperLimit / (LowerLimit + UpperLimit), Math.Abs(ChartDataSource.RowList(SectionIndex)), LastColumn)
+                    CellWriter.WriteNumber(UpperLimit / (LowerLimit + UpperLimit), Math.Abs(ChartDataSource.RowList(SectionIndex)), LastColumn)
                 End If
             End If
 

@@ -58,8 +58,8 @@ Partial Friend NotInheritable Class SummaryReport
                 ' When Hue is -1, the predicted value and the residual are written back to the
                 ' data for this case.
                 If Hue = -1 Then
-                    CellWriter.ConvertValue(Density, 1, Budget, Mode, _sectionIndexes, _sectionMarks)
-                    CellWriter.ConvertValue(Targets(CurrentRow), 2, Budget, Mode, _sectionIndexes, _sectionMarks)
+                    CellWriter.WriteStorageValue(Density, 1, Budget, Mode, _sectionIndexes, _sectionMarks)
+                    CellWriter.WriteStorageValue(Targets(CurrentRow), 2, Budget, Mode, _sectionIndexes, _sectionMarks)
                 End If
             End If
         Next

@@ -499,7 +499,7 @@ Module SummaryStatistics
                         ' Each included rate is also written for its case when resultColumn > 0.
                         If resultColumn > 0 Then
                             'Save Results
-                            CellWriter.AddWeighted(temp, caseIndex, resultColumn)
+                            CellWriter.WriteNumber(temp, caseIndex, resultColumn)
                         End If
                     End If
                 End If

@@ -267,8 +267,8 @@ Namespace Reporting
                 ' (slot 2) passed on for the row.
                 If (_groupCount = -1) Then
                     '...COMPUTE LOW UP
-                    CellWriter.ConvertValue(predicted, 1, _missingCode, row, _rowKeys, _crossTab)
-                    CellWriter.ConvertValue(_yValues(rowNo), 2, _missingCode, row, _rowKeys, _crossTab)
+                    CellWriter.WriteStorageValue(predicted, 1, _missingCode, row, _rowKeys, _crossTab)
+                    CellWriter.WriteStorageValue(_yValues(rowNo), 2, _missingCode, row, _rowKeys, _crossTab)
                 End If
             Next
 

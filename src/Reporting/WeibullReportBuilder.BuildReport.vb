@@ -131,17 +131,17 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                     _leftMargin = _leftMargin + 1
                     ' Columns 1, 24, 25, 26 and 6 receive the estimate, the three bounds and the
                     ' group's cell value.
-                    Call CellWriter.ConvertValue(_estimateMatrix(0, _rowIndex2), 1, 1, _leftMargin, _counters, _decimalPlaces)
+                    Call CellWriter.WriteStorageValue(_estimateMatrix(0, _rowIndex2), 1, 1, _leftMargin, _counters, _decimalPlaces)
 
-                    Call CellWriter.ConvertValue(_scaleParam, 24, 1, _leftMargin, _counters, _decimalPlaces)
-
-
-                    Call CellWriter.ConvertValue(_firstValue, 25, 1, _leftMargin, _counters, _decimalPlaces)
-
-                    Call CellWriter.ConvertValue(_shapeParam, 26, 1, _leftMargin, _counters, _decimalPlaces)
+                    Call CellWriter.WriteStorageValue(_scaleParam, 24, 1, _leftMargin, _counters, _decimalPlaces)
 
 
-                    Call CellWriter.ConvertValue(_cellValues(_groupIndex), 6, 1, _leftMargin, _counters, _decimalPlaces)
+                    Call CellWriter.WriteStorageValue(_firstValue, 25, 1, _leftMargin, _counters, _decimalPlaces)
+
+                    Call CellWriter.WriteStorageValue(_shapeParam, 26, 1, _leftMargin, _counters, _decimalPlaces)
+
+
+                    Call CellWriter.WriteStorageValue(_cellValues(_groupIndex), 6, 1, _leftMargin, _counters, _decimalPlaces)
 
 
                 End If

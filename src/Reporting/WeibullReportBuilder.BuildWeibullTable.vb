@@ -139,14 +139,14 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                 'Store results as tables
                 If _frequencyCount > 0 And _noteCount = 0 Then
                     _variableCount += 1
-                    CellWriter.ConvertValue(_dataSet.P1DX(_rowIndex2), 1, 1, _variableCount, _counters, _decimalPlaces)
-                    If _logLikelihood <> -1.7E+308 Then CellWriter.ConvertValue(_logLikelihood, 2, 1, _variableCount, _counters, _decimalPlaces)
-                    If _failureProbability <> -1.7E+308 Then CellWriter.ConvertValue(_failureProbability, 3, 1, _variableCount, _counters, _decimalPlaces)
-                    If _hazardRatio <> -1.7E+308 Then CellWriter.ConvertValue(_hazardRatio, 4, 1, _variableCount, _counters, _decimalPlaces)
-                    If _upperCi <> -1.7E+308 Then CellWriter.ConvertValue(_upperCi, 5, 1, _variableCount, _counters, _decimalPlaces)
+                    CellWriter.WriteStorageValue(_dataSet.P1DX(_rowIndex2), 1, 1, _variableCount, _counters, _decimalPlaces)
+                    If _logLikelihood <> -1.7E+308 Then CellWriter.WriteStorageValue(_logLikelihood, 2, 1, _variableCount, _counters, _decimalPlaces)
+                    If _failureProbability <> -1.7E+308 Then CellWriter.WriteStorageValue(_failureProbability, 3, 1, _variableCount, _counters, _decimalPlaces)
+                    If _hazardRatio <> -1.7E+308 Then CellWriter.WriteStorageValue(_hazardRatio, 4, 1, _variableCount, _counters, _decimalPlaces)
+                    If _upperCi <> -1.7E+308 Then CellWriter.WriteStorageValue(_upperCi, 5, 1, _variableCount, _counters, _decimalPlaces)
                     ' Column 6 holds the group's value, so each stored row can be traced to its
                     ' group.
-                    CellWriter.ConvertValue(_cellValues(_groupIndex), 6, 1, _variableCount, _counters, _decimalPlaces)
+                    CellWriter.WriteStorageValue(_cellValues(_groupIndex), 6, 1, _variableCount, _counters, _decimalPlaces)
                 End If
 
             Next _rowIndex2

@@ -120,13 +120,13 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                 ' each item row takes the next export row, continuing after earlier calls.
                 If (_plotHeight <> 0) Then
                     _plotWidth = _plotWidth + 1
-                    CellWriter.ConvertValue(_estimateMatrix(0, _rowIndex2), 1, 1, _plotWidth, _counters, _decimalPlaces)
-                    CellWriter.ConvertValue(_estimateMatrix(_groupIndex, _rowIndex2), 21, 1, _plotWidth, _counters, _decimalPlaces)
+                    CellWriter.WriteStorageValue(_estimateMatrix(0, _rowIndex2), 1, 1, _plotWidth, _counters, _decimalPlaces)
+                    CellWriter.WriteStorageValue(_estimateMatrix(_groupIndex, _rowIndex2), 21, 1, _plotWidth, _counters, _decimalPlaces)
 
-                    If (_estimateMatrix(_groupIndex, _rowIndex2) <> -1.7E+308) Then CellWriter.ConvertValue(_residualMatrix(_groupIndex, _rowIndex2), 22, 1, _plotWidth, _counters, _decimalPlaces)
-                    If (_estimateMatrix(_groupIndex, _rowIndex2) <> -1.7E+308) Then CellWriter.ConvertValue(_lowerMatrix(_groupIndex, _rowIndex2), 23, 1, _plotWidth, _counters, _decimalPlaces)
+                    If (_estimateMatrix(_groupIndex, _rowIndex2) <> -1.7E+308) Then CellWriter.WriteStorageValue(_residualMatrix(_groupIndex, _rowIndex2), 22, 1, _plotWidth, _counters, _decimalPlaces)
+                    If (_estimateMatrix(_groupIndex, _rowIndex2) <> -1.7E+308) Then CellWriter.WriteStorageValue(_lowerMatrix(_groupIndex, _rowIndex2), 23, 1, _plotWidth, _counters, _decimalPlaces)
 
-                    CellWriter.ConvertValue(_cellValues(_groupIndex), 6, 1, _plotWidth, _counters, _decimalPlaces)
+                    CellWriter.WriteStorageValue(_cellValues(_groupIndex), 6, 1, _plotWidth, _counters, _decimalPlaces)
                 End If
             Next _rowIndex2
 

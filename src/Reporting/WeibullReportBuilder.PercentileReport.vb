@@ -147,12 +147,12 @@ Partial NotInheritable Class WeibullReportBuilder
 				' marker are left unwritten.
 				If _maxIterations > 0 Then
 					_iterationCount = _iterationCount + 1
-					Call CellWriter.ConvertValue(_dataSet.Percentiles(_rowIndex2) * 100, 7, 1, _iterationCount, _counters, _decimalPlaces)
-					If _convergenceTol <> -1.7E+308 Then Call CellWriter.ConvertValue(_convergenceTol, 8, 1, _iterationCount, _counters, _decimalPlaces)
-					If _survivalProbability <> -1.7E+308 Then Call CellWriter.ConvertValue(_survivalProbability, 9, 1, _iterationCount, _counters, _decimalPlaces)
-					If _hazardRatio <> -1.7E+308 Then Call CellWriter.ConvertValue(_hazardRatio, 10, 1, _iterationCount, _counters, _decimalPlaces)
-					If _upperCi <> -1.7E+308 Then Call CellWriter.ConvertValue(_upperCi, 11, 1, _iterationCount, _counters, _decimalPlaces)
-					Call CellWriter.ConvertValue(_cellValues(_groupIndex), 12, 1, _iterationCount, _counters, _decimalPlaces)
+					Call CellWriter.WriteStorageValue(_dataSet.Percentiles(_rowIndex2) * 100, 7, 1, _iterationCount, _counters, _decimalPlaces)
+					If _convergenceTol <> -1.7E+308 Then Call CellWriter.WriteStorageValue(_convergenceTol, 8, 1, _iterationCount, _counters, _decimalPlaces)
+					If _survivalProbability <> -1.7E+308 Then Call CellWriter.WriteStorageValue(_survivalProbability, 9, 1, _iterationCount, _counters, _decimalPlaces)
+					If _hazardRatio <> -1.7E+308 Then Call CellWriter.WriteStorageValue(_hazardRatio, 10, 1, _iterationCount, _counters, _decimalPlaces)
+					If _upperCi <> -1.7E+308 Then Call CellWriter.WriteStorageValue(_upperCi, 11, 1, _iterationCount, _counters, _decimalPlaces)
+					Call CellWriter.WriteStorageValue(_cellValues(_groupIndex), 12, 1, _iterationCount, _counters, _decimalPlaces)
 				End If
 
 			Next _rowIndex2

@@ -23,12 +23,12 @@ Partial Friend NotInheritable Class XbarChartBuilder
 				NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(570922) & _jointCount)
 			End If
 
-			CellWriter.ConvertValue(ChartTypes(_jointCount).xbar, 1, 1, ChartTypes(_jointCount).Row, _cellIndices, _labelGrid)
+			CellWriter.WriteStorageValue(ChartTypes(_jointCount).xbar, 1, 1, ChartTypes(_jointCount).Row, _cellIndices, _labelGrid)
 
 			If _chartParams.RangeChart = 0 Then
-				CellWriter.ConvertValue(ChartTypes(_jointCount).Range, 2, 1, ChartTypes(_jointCount).Row, _cellIndices, _labelGrid)
+				CellWriter.WriteStorageValue(ChartTypes(_jointCount).Range, 2, 1, ChartTypes(_jointCount).Row, _cellIndices, _labelGrid)
 			Else
-				CellWriter.ConvertValue(ChartTypes(_jointCount).SD, 2, 1, ChartTypes(_jointCount).Row, _cellIndices, _labelGrid)
+				CellWriter.WriteStorageValue(ChartTypes(_jointCount).SD, 2, 1, ChartTypes(_jointCount).Row, _cellIndices, _labelGrid)
 			End If
 		Next
 	End Sub

@@ -156,13 +156,13 @@ Namespace Reporting
                 End If
                 ' Column 1 holds the subgroup mean and column 2 the range or standard deviation,
                 ' on the row stored with each subgroup.
-                CellWriter.ConvertValue(ChartStatistics(_tickCount).xbar, 1, 1, ChartStatistics(_tickCount).Row, _rankList, _plotCellIndex)
+                CellWriter.WriteStorageValue(ChartStatistics(_tickCount).xbar, 1, 1, ChartStatistics(_tickCount).Row, _rankList, _plotCellIndex)
                 ' RangeChart 0 selects the range; any other value selects the standard deviation,
                 ' matching the axis label in PlotRBarChart.
                 If ChartParameters.RangeChart = 0 Then
-                    CellWriter.ConvertValue(ChartStatistics(_tickCount).Range, 2, 1, ChartStatistics(_tickCount).Row, _rankList, _plotCellIndex)
+                    CellWriter.WriteStorageValue(ChartStatistics(_tickCount).Range, 2, 1, ChartStatistics(_tickCount).Row, _rankList, _plotCellIndex)
                 Else
-                    CellWriter.ConvertValue(ChartStatistics(_tickCount).SD, 2, 1, ChartStatistics(_tickCount).Row, _rankList, _plotCellIndex)
+                    CellWriter.WriteStorageValue(ChartStatistics(_tickCount).SD, 2, 1, ChartStatistics(_tickCount).Row, _rankList, _plotCellIndex)
                 End If
             Next _tickCount
 

@@ -196,7 +196,7 @@ Partial Friend NotInheritable Class XbarChartBuilder3
 		' The notes box is written back after every append.
 		_panelForm.RichTextBox_Notes = dtnotes
 
-		' ItemLevels(1) must be set before ConvertValue reads it.
+		' ItemLevels(1) must be set before WriteStorageValue reads it.
 		ItemLevels(1) = 1
 
 		'Logical check for data set
@@ -209,11 +209,11 @@ Partial Friend NotInheritable Class XbarChartBuilder3
 				_panelForm.RichTextBox_Notes = dtnotes
 			End If
 			' Range or SD goes in with 2 below, and xbar with 1, both at the subgroup's own row.
-			CellWriter.ConvertValue(BarTypes(LineCount).xbar, 1, 1, BarTypes(LineCount).Row, ItemLevels, DeltaGrid)
+			CellWriter.WriteStorageValue(BarTypes(LineCount).xbar, 1, 1, BarTypes(LineCount).Row, ItemLevels, DeltaGrid)
 			If _chartParams.RangeChart = 0 Then
-				CellWriter.ConvertValue(BarTypes(LineCount).Range, 2, 1, BarTypes(LineCount).Row, ItemLevels, DeltaGrid)
+				CellWriter.WriteStorageValue(BarTypes(LineCount).Range, 2, 1, BarTypes(LineCount).Row, ItemLevels, DeltaGrid)
 			Else
-				CellWriter.ConvertValue(BarTypes(LineCount).SD, 2, 1, BarTypes(LineCount).Row, ItemLevels, DeltaGrid)
+				CellWriter.WriteStorageValue(BarTypes(LineCount).SD, 2, 1, BarTypes(LineCount).Row, ItemLevels, DeltaGrid)
 			End If
 		Next LineCount
 

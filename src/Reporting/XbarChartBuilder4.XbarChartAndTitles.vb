@@ -139,7 +139,7 @@ Namespace Reporting
             For TickCount = 1 To QcParams.obscount
                 ' Yields every 500 subgroups, with one more call after the loop for the remainder.
                 If TickCount Mod 500 = 0 Then ProgressReporter.DoEvents()
-                CellWriter.ConvertValue(XBars(TickCount).xbar, 1, 1, XBars(TickCount).Row, Lookup, Matrix)
+                CellWriter.WriteStorageValue(XBars(TickCount).xbar, 1, 1, XBars(TickCount).Row, Lookup, Matrix)
             Next TickCount
             ProgressReporter.DoEvents()
         End Sub

@@ -190,7 +190,7 @@ Namespace Reporting
                 ' Lets the form process messages every 500 subgroups, and once more after the
                 ' loop, so long runs do not freeze the UI.
                 If _pageNumber Mod 500 = 0 Then ProgressReporter.DoEvents()
-                CellWriter.ConvertValue(_xbarData(_pageNumber).xbar, 1, 1, _xbarData(_pageNumber).Row, _orderArray, _matrixIndices)
+                CellWriter.WriteStorageValue(_xbarData(_pageNumber).xbar, 1, 1, _xbarData(_pageNumber).Row, _orderArray, _matrixIndices)
             Next
             ProgressReporter.DoEvents()
         End Sub

@@ -21,13 +21,13 @@ Partial Friend NotInheritable Class XbarChartCalculator
                 NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(Repeats))
             End If
 
-            CellWriter.ConvertValue(XbarPoints(Repeats).xbar, 1, 1, XbarPoints(Repeats).Row, ElementTypes, Connectivity)
+            CellWriter.WriteStorageValue(XbarPoints(Repeats).xbar, 1, 1, XbarPoints(Repeats).Row, ElementTypes, Connectivity)
 
             ' RangeChart 0 writes the range to column 2; any other value writes the SD.
             If _parameters.RangeChart = 0 Then
-                CellWriter.ConvertValue(XbarPoints(Repeats).Range, 2, 1, XbarPoints(Repeats).Row, ElementTypes, Connectivity)
+                CellWriter.WriteStorageValue(XbarPoints(Repeats).Range, 2, 1, XbarPoints(Repeats).Row, ElementTypes, Connectivity)
             Else
-                CellWriter.ConvertValue(XbarPoints(Repeats).SD, 2, 1, XbarPoints(Repeats).Row, ElementTypes, Connectivity)
+                CellWriter.WriteStorageValue(XbarPoints(Repeats).SD, 2, 1, XbarPoints(Repeats).Row, ElementTypes, Connectivity)
             End If
 
         Next Repeats
