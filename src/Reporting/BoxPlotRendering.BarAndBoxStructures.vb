@@ -22,7 +22,7 @@ Partial Module BoxPlotRendering
             ax.Ref.DataMax = dataMax
             ax.Ref.DataMin = dataMin
             AxisUtil.SetAxisLimits(ax, ax, dataMin, dataMax)
-            PlotWriter2.FinalizeAxis(ax)
+            PlotWriter2.ComputeAxisFormat(ax)
             axisMin = ax.Ref.Minimum
             niceMin = ax.Ref.DataMinNice
             axisMax = ax.Ref.Maximum

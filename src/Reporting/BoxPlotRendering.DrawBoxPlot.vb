@@ -12,7 +12,7 @@ Partial Module BoxPlotRendering
     ''' <summary>
     ''' Renders one box plot into the metafile named in BoxParm.SPL.MetaFileName. It
     ''' returns early when that metafile cannot be opened or when the worker reports cancellation.
-    ''' Either early return also skips the label finalization at the end, so FinalizeLayout runs
+    ''' Either early return also skips the label finalization at the end, so RestoreLabel runs
     ''' only after every ordered object has been drawn.
     ''' </summary>
     Public Sub DrawBoxPlot(ByRef BoxParm As BoxPlotInStructure, ByRef bp As BoxPlotStructure, ByRef Worker As System.ComponentModel.BackgroundWorker)
@@ -761,23 +761,23 @@ Partial Module BoxPlotRendering
 
         ' Runs after the metafile and graphics are disposed. Cancellation or a missing metafile
         ' returns before this point.
-        Call PlotWriter2.FinalizeLayout(bp.Axis(bp.Meta.HiGrp).Label)
-        Call PlotWriter2.FinalizeLayout(bp.Axis(bp.Meta.LoGrp).Label)
-        Call PlotWriter2.FinalizeLayout(bp.Axis(bp.Meta.LoNum).Label)
-        Call PlotWriter2.FinalizeLayout(bp.Axis(bp.Meta.HiNum).Label)
-        Call PlotWriter2.FinalizeLayout(bp.Labs.Title1(aHort1))
-        Call PlotWriter2.FinalizeLayout(bp.Labs.Title2(aHort1))
-        Call PlotWriter2.FinalizeLayout(bp.Labs.Title1(aHortHi))
-        Call PlotWriter2.FinalizeLayout(bp.Labs.Title2(aHortHi))
-        Call PlotWriter2.FinalizeLayout(bp.Labs.Title1(aVert1))
-        Call PlotWriter2.FinalizeLayout(bp.Labs.Title2(aVert1))
-        Call PlotWriter2.FinalizeLayout(bp.Labs.Title1(aVert2))
-        Call PlotWriter2.FinalizeLayout(bp.Labs.Title2(aVert2))
+        Call PlotWriter2.RestoreLabel(bp.Axis(bp.Meta.HiGrp).Label)
+        Call PlotWriter2.RestoreLabel(bp.Axis(bp.Meta.LoGrp).Label)
+        Call PlotWriter2.RestoreLabel(bp.Axis(bp.Meta.LoNum).Label)
+        Call PlotWriter2.RestoreLabel(bp.Axis(bp.Meta.HiNum).Label)
+        Call PlotWriter2.RestoreLabel(bp.Labs.Title1(aHort1))
+        Call PlotWriter2.RestoreLabel(bp.Labs.Title2(aHort1))
+        Call PlotWriter2.RestoreLabel(bp.Labs.Title1(aHortHi))
+        Call PlotWriter2.RestoreLabel(bp.Labs.Title2(aHortHi))
+        Call PlotWriter2.RestoreLabel(bp.Labs.Title1(aVert1))
+        Call PlotWriter2.RestoreLabel(bp.Labs.Title2(aVert1))
+        Call PlotWriter2.RestoreLabel(bp.Labs.Title1(aVert2))
+        Call PlotWriter2.RestoreLabel(bp.Labs.Title2(aVert2))
         For z = 1 To bp.Labs.NumComments
-            Call PlotWriter2.FinalizeLayout(bp.Labs.Comments(z))
+            Call PlotWriter2.RestoreLabel(bp.Labs.Comments(z))
         Next z
-        Call PlotWriter2.FinalizeLayout(bp.Legend.Label)
-        Call PlotWriter2.FinalizeLayout(bp.Legend.Label2)
+        Call PlotWriter2.RestoreLabel(bp.Legend.Label)
+        Call PlotWriter2.RestoreLabel(bp.Legend.Label2)
 
 #End Region
     End Sub

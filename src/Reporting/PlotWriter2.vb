@@ -381,10 +381,6 @@ Module PlotWriter2
         If label.Text = pair.Value Then label.Text = pair.Key
     End Sub
 
-    Sub FinalizeLayout(ByRef label As ScatterPlots.TextLineStructure)
-        RestoreLabel(label)
-    End Sub
-
     Sub RestoreLabelText(ByRef label As ScatterPlots.TextLineStructure)
         RestoreLabel(label)
     End Sub
@@ -530,10 +526,6 @@ Module PlotWriter2
     End Function
 
     Sub FormatYAxis(ByRef axis As ScatterPlots.AxisParmsType)
-        ComputeAxisFormat(axis)
-    End Sub
-
-    Sub FinalizeAxis(ByRef axis As ScatterPlots.AxisParmsType)
         ComputeAxisFormat(axis)
     End Sub
 
