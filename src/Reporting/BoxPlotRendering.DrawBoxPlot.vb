@@ -235,8 +235,8 @@ Partial Module BoxPlotRendering
                 For z = 1 To BoxParm.SPL.NumRows
                     ' Rows with a frequency of zero or less are skipped entirely.
                     If BoxParm.XYData(z).F > 0 Then
-                        Call PlotWriter2.ProcessCellData(BoxParm.XYData(z).Grp1, MaxNumHoriz, Min2XData, Max2XData, XValue, OutOfAxisRange)
-                        Call PlotWriter2.ProcessCellData(BoxParm.XYData(z).Y, MaxNumVert, Min2YData, Max2YData, YValue, YOutOfRange)
+                        Call PlotWriter2.CheckValueOutOfRange(BoxParm.XYData(z).Grp1, MaxNumHoriz, Min2XData, Max2XData, XValue, OutOfAxisRange)
+                        Call PlotWriter2.CheckValueOutOfRange(BoxParm.XYData(z).Y, MaxNumVert, Min2YData, Max2YData, YValue, YOutOfRange)
                         ' Rows whose Y came back as the -1.7E+308 sentinel add no observations and
                         ' do not widen the X range.
                         If YValue <> Missing Then
@@ -282,17 +282,17 @@ Partial Module BoxPlotRendering
                                         Case _ProcDataInputType.HiLoBaseBoxX, _ProcDataInputType.HiLoBaseBoxY, _ProcDataInputType.HiLoBoxX, _ProcDataInputType.HiLoBoxY
                                             Select Case BoxParm.SPL.YErrorInputType
                                                 Case _UserErrorInputType.NoError
-                                                    Call PlotWriter2.ProcessCellData(BoxParm.XYData(z).ErrY.UserDelta, MaxNumVert, Min2YData, Max2YData, UserDelta, YOutOfRange)
+                                                    Call PlotWriter2.CheckValueOutOfRange(BoxParm.XYData(z).ErrY.UserDelta, MaxNumVert, Min2YData, Max2YData, UserDelta, YOutOfRange)
                                                     .ErrY.UserDelta = UserDelta
                                                 Case _UserErrorInputType.ConstantError
-                                                    Call PlotWriter2.ProcessCellData(BoxParm.XYData(z).ErrY.UserDelta, MaxNumVert, Min2YData, Max2YData, UserDelta, YOutOfRange)
+                                                    Call PlotWriter2.CheckValueOutOfRange(BoxParm.XYData(z).ErrY.UserDelta, MaxNumVert, Min2YData, Max2YData, UserDelta, YOutOfRange)
                                                     .ErrY.UserDelta = UserDelta
                                                 Case _UserErrorInputType.AbsoluteError
 
-                                                    Call PlotWriter2.ProcessCellData(BoxParm.XYData(z).ErrY.UserUpperBound, MaxNumVert, Min2YData, Max2YData, UserDelta, YOutOfRange)
+                                                    Call PlotWriter2.CheckValueOutOfRange(BoxParm.XYData(z).ErrY.UserUpperBound, MaxNumVert, Min2YData, Max2YData, UserDelta, YOutOfRange)
                                                     .ErrY.UserUpperBound = UserDelta
 
-                                                    Call PlotWriter2.ProcessCellData(BoxParm.XYData(z).ErrY.UserLowerBound, MaxNumVert, Min2YData, Max2YData, UserDelta, YOutOfRange)
+                                                    Call PlotWriter2.CheckValueOutOfRange(BoxParm.XYData(z).ErrY.UserLowerBound, MaxNumVert, Min2YData, Max2YData, UserDelta, YOutOfRange)
                                                     .ErrY.UserLowerBound = UserDelta
 
                                             End Select

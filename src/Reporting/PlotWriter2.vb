@@ -328,7 +328,7 @@ Module PlotWriter2
     End Sub
 
     ''' <summary>CheckValue, telling whether the value is out of range instead.</summary>
-    Sub ProcessCellData(ByVal value As Double, ByVal scale As Integer, ByVal minValue As Double, ByVal maxValue As Double, ByRef result As Double, ByRef outOfRange As Boolean)
+    Sub CheckValueOutOfRange(ByVal value As Double, ByVal scale As Integer, ByVal minValue As Double, ByVal maxValue As Double, ByRef result As Double, ByRef outOfRange As Boolean)
         Dim valid As Boolean
         CheckValue(value, scale, minValue, maxValue, result, valid)
         outOfRange = Not valid
