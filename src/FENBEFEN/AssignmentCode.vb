@@ -116,7 +116,7 @@ Namespace FENBEFEN
                             Labels(I) = StringTable.GetString(2549)
                         End If
                     Case Else
-                        Labels(I) = IndexHelper.GetLevelLabs(LabelOpt - 1, 20, True)
+                        Labels(I) = IndexHelper.GetDecimalFormat(LabelOpt - 1, 20, True)
                 End Select
             Next
             'Set titles

@@ -95,7 +95,7 @@ Partial Public NotInheritable Class GeoRegCode
                 End If
             Case Else
                 ' A non-zero choice n is passed on as the zero-based index n - 1.
-                Formats(JM34) = Reporting.IndexHelper.IntToChar(JMInt - 1, 20, True)
+                Formats(JM34) = Reporting.IndexHelper.GetDecimalFormat(JMInt - 1, 20, True)
 
             End Select
         Next JM34

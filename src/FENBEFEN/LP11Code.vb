@@ -117,7 +117,7 @@ Namespace FENBEFEN
                             Labels(o) = StringTable.GetString(2549)
                         End If
                     Case Else
-                        Labels(o) = IndexHelper.GetFormatName(n - 1, 20, True)
+                        Labels(o) = IndexHelper.GetDecimalFormat(n - 1, 20, True)
                 End Select
             Next o
 

@@ -100,7 +100,7 @@ Public NotInheritable Class TransAlgCode
                         Labels(iv) = StringTable.GetString(2549)
                     End If
                 Case Else
-                    Labels(iv) = IndexHelper.GetColumnName(MoreData - 1, 20, True)
+                    Labels(iv) = IndexHelper.GetDecimalFormat(MoreData - 1, 20, True)
             End Select
         Next
 

@@ -105,7 +105,7 @@ Partial Public NotInheritable Class ZIPcode
                         _formatStrings(x) = Reporting.StringTable.GetString(949498)
                     End If
                 Case Else
-                    _formatStrings(x) = Reporting.IndexHelper.GetIndexLabel(rv - 1, 20, True)
+                    _formatStrings(x) = Reporting.IndexHelper.GetDecimalFormat(rv - 1, 20, True)
             End Select
         Next x
 

@@ -144,7 +144,7 @@ Namespace Reporting
                                 _labels(_currentIndex) = StringTable.GetString(949498)
                             End If
                         Case Else
-                            _labels(_currentIndex) = IndexHelper.GetColumnLabel(_covariateCount - 1, 20, True)
+                            _labels(_currentIndex) = IndexHelper.GetDecimalFormat(_covariateCount - 1, 20, True)
                     End Select
                 End If
             Next

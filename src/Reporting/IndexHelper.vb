@@ -21,59 +21,11 @@ Partial Module IndexHelper
         Return FormatIndex(decimals, width, fixedDecimals)
     End Function
 
-    Function GetLabel(ByVal decimals As Integer, ByVal width As Integer, ByVal fixedDecimals As Boolean) As String
-        Return FormatIndex(decimals, width, fixedDecimals)
-    End Function
-
-    Function ColumnLabel(ByVal decimals As Integer, ByVal width As Integer, ByVal fixedDecimals As Boolean) As String
-        Return FormatIndex(decimals, width, fixedDecimals)
-    End Function
-
-    Function GetLevelLabs(ByVal decimals As Integer, ByVal width As Integer, ByVal fixedDecimals As Boolean) As String
-        Return FormatIndex(decimals, width, fixedDecimals)
-    End Function
-
-    Function IntToChar(ByVal decimals As Integer, ByVal width As Integer, ByVal fixedDecimals As Boolean) As String
-        Return FormatIndex(decimals, width, fixedDecimals)
-    End Function
-
-    Function GetIndexLabel(ByVal decimals As Integer, ByVal width As Integer, ByVal fixedDecimals As Boolean) As String
-        Return FormatIndex(decimals, width, fixedDecimals)
-    End Function
-
-    Function GetFormatName(ByVal decimals As Integer, ByVal width As Integer, ByVal fixedDecimals As Boolean) As String
-        Return FormatIndex(decimals, width, fixedDecimals)
-    End Function
-
     Function GetFormatString(ByVal decimals As Integer, ByVal width As Integer, ByVal fixedDecimals As Boolean) As String
         Return FormatIndex(decimals, width, fixedDecimals)
     End Function
 
-    Function GetColumnName(ByVal decimals As Integer, ByVal width As Integer, ByVal fixedDecimals As Boolean) As String
-        Return FormatIndex(decimals, width, fixedDecimals)
-    End Function
-
     Function GetDecimalFormat(ByVal decimals As Integer, ByVal width As Integer, ByVal fixedDecimals As Boolean) As String
-        Return FormatIndex(decimals, width, fixedDecimals)
-    End Function
-
-    Function FormatLabel(ByVal decimals As Integer, ByVal width As Integer, ByVal fixedDecimals As Boolean) As String
-        Return FormatIndex(decimals, width, fixedDecimals)
-    End Function
-
-    Function GetColumnLabel(ByVal decimals As Integer, ByVal width As Integer, ByVal fixedDecimals As Boolean) As String
-        Return FormatIndex(decimals, width, fixedDecimals)
-    End Function
-
-    Function GetEntryLabel(ByVal decimals As Integer, ByVal width As Integer, ByVal fixedDecimals As Boolean) As String
-        Return FormatIndex(decimals, width, fixedDecimals)
-    End Function
-
-    Function GetLevelLabel(ByVal decimals As Integer, ByVal width As Integer, ByVal fixedDecimals As Boolean) As String
-        Return FormatIndex(decimals, width, fixedDecimals)
-    End Function
-
-    Function GetVariableName(ByVal decimals As Integer, ByVal width As Integer, ByVal fixedDecimals As Boolean) As String
         Return FormatIndex(decimals, width, fixedDecimals)
     End Function
 

@@ -56,7 +56,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
                     End If
                 Case Else
                     ' Level codes start at 1, so code n takes label index n-1.
-                    FormatSpecs(RowCursor) = IndexHelper.GetLabel(ItemCount - 1, 20, True)
+                    FormatSpecs(RowCursor) = IndexHelper.GetDecimalFormat(ItemCount - 1, 20, True)
             End Select
         Next
         ' ChartValues grows in steps of 100 and is filled from index 1; index 0 is never written.

@@ -104,7 +104,7 @@ Partial Friend NotInheritable Class RegressionReportWriter
                     Case Else
                         ' A choice of 0 means the default format, so the entry label index is Kord
                         ' - 1.
-                        NumberFormats(J) = IndexHelper.GetEntryLabel(Kord - 1, 20, True)
+                        NumberFormats(J) = IndexHelper.GetDecimalFormat(Kord - 1, 20, True)
                 End Select
 
             Next J

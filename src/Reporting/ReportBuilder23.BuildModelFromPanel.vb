@@ -142,7 +142,7 @@ Partial Friend NotInheritable Class ReportBuilder23
                             _labels(_currentX) = StringTable.GetString(949498)
                         End If
                     Case Else
-                        _labels(_currentX) = IndexHelper.GetLevelLabel(_levelCount - 1, 20, True)
+                        _labels(_currentX) = IndexHelper.GetDecimalFormat(_levelCount - 1, 20, True)
                 End Select
             End If
         Next

@@ -133,7 +133,7 @@ Partial Friend NotInheritable Class ReportBuilder9
                         Labels01(Number93) = StringTable.GetString(2549)
                     End If
                 Case Else
-                    Labels01(Number93) = IndexHelper.ColumnLabel(Number116 - 1, 20, True)
+                    Labels01(Number93) = IndexHelper.GetDecimalFormat(Number116 - 1, 20, True)
             End Select
         Next
 

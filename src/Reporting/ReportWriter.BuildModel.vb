@@ -78,7 +78,7 @@ Partial Friend NotInheritable Class ReportWriter
                         _formatStrings(ActiveIndex) = StringTable.GetString(949498)
                     End If
                 Case Else
-                    _formatStrings(ActiveIndex) = IndexHelper.GetVariableName(_replicateCount - 1, 20, True)
+                    _formatStrings(ActiveIndex) = IndexHelper.GetDecimalFormat(_replicateCount - 1, 20, True)
             End Select
         Next
 

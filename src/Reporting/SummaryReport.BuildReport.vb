@@ -42,7 +42,7 @@ Namespace Reporting
                     Case 0
                         _columnFormats(Delay) = ""
                     Case Else
-                        _columnFormats(Delay) = IndexHelper.ColumnLabel(Denominator - 1, 20, True)
+                        _columnFormats(Delay) = IndexHelper.GetDecimalFormat(Denominator - 1, 20, True)
                 End Select
             Next Delay
             '-- ******************** --

@@ -100,7 +100,7 @@ Partial Friend NotInheritable Class TwoStageRegression
                   _formatStrings(j) = StringTable.GetString(2549)
                End If
             Case Else
-               _formatStrings(j) = IndexHelper.FormatLabel(_lineCount - 1, 20, True)
+               _formatStrings(j) = IndexHelper.GetDecimalFormat(_lineCount - 1, 20, True)
          End Select
       Next j
 

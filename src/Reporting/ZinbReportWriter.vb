@@ -119,7 +119,7 @@ Partial Friend NotInheritable Class ZinbReportWriter
 					Else
 						NumberFormats(i1) = StringTable.GetString(949498)
 					End If
-				Case Else : NumberFormats(i1) = IndexHelper.GetLabel(index - 1, 20, True)
+				Case Else : NumberFormats(i1) = IndexHelper.GetDecimalFormat(index - 1, 20, True)
 			End Select
 		Next i1
 
