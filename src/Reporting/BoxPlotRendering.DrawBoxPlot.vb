@@ -495,7 +495,7 @@ Partial Module BoxPlotRendering
 
                 Call SetupAxisScale(bp.NumFactors, bp.Axis(bp.Meta.HiGrp), BoxParm.SPL, g, False)
                 Call SetupAxisScale(bp.NumFactors, bp.Axis(bp.Meta.LoGrp), BoxParm.SPL, g, False)
-                ' These final ranges feed SizeStuff below.
+                ' These final ranges feed ComputeSlopeIntercept below.
                 bp.Meta.Max(aBoxLong) = bp.Axis(bp.Meta.HiGrp).Ref.Maximum
                 bp.Meta.Min(aBoxLong) = bp.Axis(bp.Meta.HiGrp).Ref.Minimum
                 bp.Meta.Max(aBoxNum) = bp.Axis(bp.Meta.LoNum).Ref.Maximum
@@ -586,8 +586,8 @@ Partial Module BoxPlotRendering
                 ' The numeric range is mapped onto the pixel span between the two group axes, and
                 ' the group range onto the span between the numeric axes. Each call yields an
                 ' intercept and slope that are copied to both axes of the pair.
-                Call PlotMath.SizeStuff(bp.Meta.Min(aBoxNum), bp.Meta.Max(aBoxNum), MathHelper.GetDouble(bp.Meta.AxisLoc(bp.Meta.LoGrp), 0), MathHelper.GetDouble(bp.Meta.AxisLoc(bp.Meta.HiGrp), 0), bp.Meta.Intercept(aBoxNum), bp.Meta.Slope(aBoxNum))
-                Call PlotMath.SizeStuff(bp.Meta.Min(aBoxLong), bp.Meta.Max(aBoxLong), MathHelper.GetDouble(bp.Meta.AxisLoc(bp.Meta.LoNum), 0), MathHelper.GetDouble(bp.Meta.AxisLoc(bp.Meta.HiNum), 0), bp.Meta.Intercept(aBoxLong), bp.Meta.Slope(aBoxLong))
+                Call PlotMath.ComputeSlopeIntercept(bp.Meta.Min(aBoxNum), bp.Meta.Max(aBoxNum), MathHelper.GetDouble(bp.Meta.AxisLoc(bp.Meta.LoGrp), 0), MathHelper.GetDouble(bp.Meta.AxisLoc(bp.Meta.HiGrp), 0), bp.Meta.Intercept(aBoxNum), bp.Meta.Slope(aBoxNum))
+                Call PlotMath.ComputeSlopeIntercept(bp.Meta.Min(aBoxLong), bp.Meta.Max(aBoxLong), MathHelper.GetDouble(bp.Meta.AxisLoc(bp.Meta.LoNum), 0), MathHelper.GetDouble(bp.Meta.AxisLoc(bp.Meta.HiNum), 0), bp.Meta.Intercept(aBoxLong), bp.Meta.Slope(aBoxLong))
                 bp.Axis(bp.Meta.LoGrp).Intercept = bp.Meta.Intercept(aBoxLong)
                 bp.Axis(bp.Meta.LoGrp).Slope = bp.Meta.Slope(aBoxLong)
                 bp.Axis(bp.Meta.HiGrp).Intercept = bp.Meta.Intercept(aBoxLong)

@@ -145,7 +145,7 @@ Namespace Reporting
 									' NOW CALCULATE THE HEIGHT OF THE LINE
 									BP.Legend.NumEntries = BP.Legend.NumEntries + 1
 									If (BP.Legend.TLab(LineCount).CustomTitle = 1) Then
-										PlotMath.CalcTextSizeGraphicsHQP(TitleText, BP.Legend.TLab(LineCount).TitleWidth, BP.Legend.TLab(LineCount).TitleHeight, gr)
+										PlotMath.MeasureText(TitleText, BP.Legend.TLab(LineCount).TitleWidth, BP.Legend.TLab(LineCount).TitleHeight, gr)
 									Else
 										BP.Legend.TLab(LineCount).TitleWidth = 0
 										BP.Legend.TLab(LineCount).TitleHeight = 0
@@ -154,7 +154,7 @@ Namespace Reporting
 									SupTitleWidthSave = BP.Legend.TLab(LineCount).TitleWidth
 									' The measured size is stored on TLab, and Tasks 2 and 3 read
 									' it back instead of measuring again.
-									PlotMath.CalcTextSizeGraphicsHQP(tb, BP.Legend.TLab(LineCount).TWidth, BP.Legend.TLab(LineCount).THeight, gr)
+									PlotMath.MeasureText(tb, BP.Legend.TLab(LineCount).TWidth, BP.Legend.TLab(LineCount).THeight, gr)
 									If (BP.Legend.TLab(LineCount).THeight > BP.Legend.MaxTHeight) Then _
 									BP.Legend.MaxTHeight = BP.Legend.TLab(LineCount).THeight
 									TWidth = BP.Legend.TLab(LineCount).TWidth
@@ -457,7 +457,7 @@ Namespace Reporting
 													' NOW CALCULATE THE HEIGHT OF THE LINE
 													BP.Legend.NumEntries = BP.Legend.NumEntries + 1
 													If (BP.Legend.TLab(LineCount).CustomTitle = 1) Then
-														PlotMath.CalcTextSizeGraphicsHQP(TitleText, BP.Legend.TLab(LineCount).TitleWidth, BP.Legend.TLab(LineCount).TitleHeight, gr)
+														PlotMath.MeasureText(TitleText, BP.Legend.TLab(LineCount).TitleWidth, BP.Legend.TLab(LineCount).TitleHeight, gr)
 													Else
 														BP.Legend.TLab(LineCount).TitleWidth = 0
 														BP.Legend.TLab(LineCount).TitleHeight = 0
@@ -473,7 +473,7 @@ Namespace Reporting
 														SupTitleHeightSave = 0
 														SupTitleWidthSave = 0
 													End If
-													PlotMath.CalcTextSizeGraphicsHQP(tb, BP.Legend.TLab(LineCount).TWidth, BP.Legend.TLab(LineCount).THeight, gr)
+													PlotMath.MeasureText(tb, BP.Legend.TLab(LineCount).TWidth, BP.Legend.TLab(LineCount).THeight, gr)
 													If (BP.Legend.TLab(LineCount).THeight > BP.Legend.MaxTHeight) Then _
 													BP.Legend.MaxTHeight = BP.Legend.TLab(LineCount).THeight
 													TWidth = BP.Legend.TLab(LineCount).TWidth
@@ -490,7 +490,7 @@ Namespace Reporting
 													BP.Legend.TLab(LineCount).LineWidth = BP.Legend.TLab(LineCount).Width
 
 												Case 2
-													PlotMath.CalcTextSizeGraphicsHQP(tb, TWidth, TextHeight, gr)
+													PlotMath.MeasureText(tb, TWidth, TextHeight, gr)
 													If (groupCounter = FirstOne) Then
 														SupTitleHeightSave = BP.Legend.TLab(LineCount).TitleHeight
 														SupTitleWidthSave = BP.Legend.TLab(LineCount).TitleWidth
@@ -502,7 +502,7 @@ Namespace Reporting
 													' rounds group 0 as well as this group.
 													Line.Line.Group(groupCounter).Style.Width = CInt(BP.Legend.TLab(LineCount).LineWidth)
 												Case 3
-													PlotMath.CalcTextSizeGraphicsHQP(tb, TWidth, TextHeight, gr)
+													PlotMath.MeasureText(tb, TWidth, TextHeight, gr)
 													If (groupCounter = FirstOne) Then
 														SupTitleHeightSave = BP.Legend.TLab(LineCount).TitleHeight
 														SupTitleWidthSave = BP.Legend.TLab(LineCount).TitleWidth
@@ -727,7 +727,7 @@ Namespace Reporting
 													' NOW CALCULATE THE HEIGHT OF THE LINE
 													BP.Legend.NumEntries = BP.Legend.NumEntries + 1
 													If (BP.Legend.TLab(LineCount).CustomTitle = 1) Then
-														PlotMath.CalcTextSizeGraphicsHQP(TitleText, BP.Legend.TLab(LineCount).TitleWidth, BP.Legend.TLab(LineCount).TitleHeight, gr)
+														PlotMath.MeasureText(TitleText, BP.Legend.TLab(LineCount).TitleWidth, BP.Legend.TLab(LineCount).TitleHeight, gr)
 													Else
 														BP.Legend.TLab(LineCount).TitleWidth = 0
 														BP.Legend.TLab(LineCount).TitleHeight = 0
@@ -739,7 +739,7 @@ Namespace Reporting
 														SupTitleHeightSave = 0
 														SupTitleWidthSave = 0
 													End If
-													PlotMath.CalcTextSizeGraphicsHQP(tb, BP.Legend.TLab(LineCount).TWidth, BP.Legend.TLab(LineCount).THeight, gr)
+													PlotMath.MeasureText(tb, BP.Legend.TLab(LineCount).TWidth, BP.Legend.TLab(LineCount).THeight, gr)
 													If (BP.Legend.TLab(LineCount).THeight > BP.Legend.MaxTHeight) Then _
 													BP.Legend.MaxTHeight = BP.Legend.TLab(LineCount).THeight
 													TWidth = BP.Legend.TLab(LineCount).TWidth
@@ -810,7 +810,7 @@ Namespace Reporting
 													BP.Legend.GLab(groupCounter).SymRadiusTrend = BoxPlotWhichSymbol.Radius
 
 												Case 2
-													PlotMath.CalcTextSizeGraphicsHQP(tb, TWidth, TextHeight, gr)
+													PlotMath.MeasureText(tb, TWidth, TextHeight, gr)
 													If (groupCounter = FirstOne) Then
 														SupTitleHeightSave = BP.Legend.TLab(LineCount).TitleHeight
 														SupTitleWidthSave = BP.Legend.TLab(LineCount).TitleWidth
@@ -822,7 +822,7 @@ Namespace Reporting
 													BoxPlotWhichSymbol.Radius = BP.Legend.GLab(groupCounter).SymRadiusTrend
 													BoxPlotWhichSymbol.PcntSize = 100
 												Case 3
-													PlotMath.CalcTextSizeGraphicsHQP(tb, TWidth, TextHeight, gr)
+													PlotMath.MeasureText(tb, TWidth, TextHeight, gr)
 													If (groupCounter = FirstOne) Then
 														SupTitleHeightSave = BP.Legend.TLab(LineCount).TitleHeight
 														SupTitleWidthSave = BP.Legend.TLab(LineCount).TitleWidth

@@ -2243,7 +2243,7 @@ RestoreSubstitutedLabels:
                 ' The font size is rounded to a whole point.
                 Txt.Font.Size = CInt(FontSize)
                 Txt.Text = Slice.Shape.Text
-                PlotMath.FillTextString(Txt, FontWidth, FontHeight, Graph)
+                PlotMath.MeasureText(Txt, FontWidth, FontHeight, Graph)
 
                 MeasureSliceTitle = FontWidth
             Else

@@ -36,10 +36,6 @@ Module PlotMath
         intercept = pixel1 - minValue * slope
     End Sub
 
-    Sub SizeStuff(ByVal minValue As Double, ByVal maxValue As Double, ByVal pixel1 As Double, ByVal pixel2 As Double, ByRef intercept As Double, ByRef slope As Double)
-        ComputeSlopeIntercept(minValue, maxValue, pixel1, pixel2, intercept, slope)
-    End Sub
-
     Sub MapRangeToPixels(ByVal minValue As Double, ByVal maxValue As Double, ByVal pixel1 As Double, ByVal pixel2 As Double, ByRef intercept As Double, ByRef slope As Double)
         ComputeSlopeIntercept(minValue, maxValue, pixel1, pixel2, intercept, slope)
     End Sub
@@ -83,15 +79,7 @@ Module PlotMath
         MeasureText(text, width, height, g)
     End Sub
 
-    Sub CalcTextSizeGraphicsHQP(ByVal text As ScatterPlots.TextLineStructure, ByRef width As Single, ByRef height As Single, ByRef g As Graphics)
-        MeasureText(text, width, height, g)
-    End Sub
-
     Sub MeasureLabel(ByVal text As ScatterPlots.TextLineStructure, ByRef width As Single, ByRef height As Single, ByRef g As Graphics)
-        MeasureText(text, width, height, g)
-    End Sub
-
-    Sub FillTextString(ByVal text As ScatterPlots.TextLineStructure, ByRef width As Single, ByRef height As Single, ByRef g As Graphics)
         MeasureText(text, width, height, g)
     End Sub
 
