@@ -24,7 +24,7 @@ Module LifeTableCalculator
         Dim randomKeys() As Double
         Dim rankOrder() As Integer
         Dim seedValue As Single
-        PlotCanvas.InitializePage(randData.LPP)
+        PlotCanvas.InitializeParams(randData.LPP)
         If kmData.NumGroups <= 1 Then Exit Sub
         ' The fixed seed makes every call start the random sequence from the same point, so the
         ' same data give the same probabilities.

@@ -26,10 +26,6 @@ Module PlotCanvas
         InitializeParams(parms)
     End Sub
 
-    Sub InitializePage(ByRef parms As ChartTypes.LinePlotParmsType)
-        InitializeParams(parms)
-    End Sub
-
     Sub InitializePlot(ByRef parms As ChartTypes.LinePlotParmsType)
         InitializeParams(parms)
     End Sub
