@@ -525,7 +525,7 @@ Partial Friend NotInheritable Class XbarChartBuilder4
 
         PanelHeight = 1
         ConvertXbarToDouble()
-        ComputeStatistics()
+        UpdateNotesAndPlot()
         BuildReportSections()
         ReportPrinter.ReserveSectionSlots(PageIndex, PanelTop, Sections, Names)
         ' The settings report is written only after both passes succeed.

@@ -11,11 +11,6 @@ Partial Friend NotInheritable Class XbarChartBuilder4
         ReportPrinter.SetStandardRulers(Rulers, 8)
     End Sub
 
-    ''' <summary>The chart of the second pass, drawn after its values are stored.</summary>
-    Private Sub ComputeStatistics()
-        UpdateNotesAndPlot()
-    End Sub
-
     ''' <summary>
     ''' The report's section of each stage: when its option is set (Slot), the points outside their
     ''' limits between the stage's first and last rows (ControlChartRules.WriteLimitExceptions).
