@@ -93,7 +93,7 @@ Partial Friend NotInheritable Class ImportForm
             End If
         End If
     End Sub
-    Private Sub OnRefreshClick(ByVal sender As Object, ByVal e As EventArgs) Handles DocumentBox.VScroll
+    Private Sub OnDocumentScroll(ByVal sender As Object, ByVal e As EventArgs) Handles DocumentBox.VScroll
         LogoPicture.Invalidate()
     End Sub
     Private Sub OnFileTypeChanged(ByVal sender As Object, ByVal e As EventArgs) Handles OptionSeven.CheckedChanged, RB_FixedWidth.CheckedChanged
