@@ -162,7 +162,7 @@ Namespace FENBEFEN
                     If .VarNo > VariabCntr1 Then
                         VariabCntr1 = .VarNo
                     End If
-                    S1(CASCntr1) = Trim(CellWriter.ComputeLimit(LabelType, 0, 0, Vars(VariabCntr)))
+                    S1(CASCntr1) = Trim(CellWriter.GetVariableName(LabelType, 0, 0, Vars(VariabCntr)))
                 End With
             Next
 
@@ -178,7 +178,7 @@ Namespace FENBEFEN
                     If .VarNo > VariabCntr1 Then
                         VariabCntr1 = .VarNo
                     End If
-                    S1(CASCntr1) = Trim(CellWriter.ComputeLimit(LabelType, 0, 0, .VarNo))
+                    S1(CASCntr1) = Trim(CellWriter.GetVariableName(LabelType, 0, 0, .VarNo))
                     .InternalType = Enums._InternalType.Text
                 End With
             End If

@@ -83,7 +83,7 @@ Partial Public NotInheritable Class CircularCorr
 					ReDim SpInParms.GroupName(1)
 					
 					If _roseSettings.GroupVar > 0 Then
-						_plotSettings.GroupVName = CellWriter.ComputeLimit(_groupVarIndex, 0, 0, _scatterPlots(1).PD.GroupVars(1))
+						_plotSettings.GroupVName = CellWriter.GetVariableName(_groupVarIndex, 0, 0, _scatterPlots(1).PD.GroupVars(1))
 					End If
 					
 					ProgressReporter.ResizeGroups(_scatterPlots(1).PD.NumGroups, _scatterPlots(1).PD.MaxGroupVars, _scatterPlots(1).PD.GroupVars, _scatterPlots(1).PD.NumGroupVars, _sectionInfos)

@@ -150,7 +150,7 @@ Namespace FENBEFEN
             ReDim VariableInfos(totalVars)
             maxVarNo = 1
             For r = 1 To totalVars
-                varNames(r) = Trim(CellWriter.ComputeLimit(nameFormat, 0.0, 0, varList(r)))
+                varNames(r) = Trim(CellWriter.GetVariableName(nameFormat, 0.0, 0, varList(r)))
                 VariableInfos(r).VarNo = varList(r)
                 If VariableInfos(r).VarNo > maxVarNo Then maxVarNo = VariableInfos(r).VarNo
             Next r

@@ -209,7 +209,7 @@ Public NotInheritable Class MILPcode
         Dim CheckFlag As Integer
         CheckFlag = 1
         For i = 1 To TotalVars
-            VarName(i) = Trim(CellWriter.ComputeLimit(SheetIndex, 0, 0, VarNo(i)))
+            VarName(i) = Trim(CellWriter.GetVariableName(SheetIndex, 0, 0, VarNo(i)))
             VariableInfos(i).VarNo = VarNo(i)
             If VariableInfos(i).VarNo > CheckFlag Then CheckFlag = VariableInfos(i).VarNo
         Next

@@ -59,7 +59,7 @@ Partial Public NotInheritable Class MichaelisMenten
 		D.MCIters = MathHelper.fCEditVal(E(17).ParagraphValues(0))
 		D.YVar = SpecParser.ReadFirstValue(1, E(1).ParagraphValues(0))
 
-		D.FPT.LabY = CellWriter.ComputeLimit(D.VariableNames, 0.0R, 0, D.YVar)
+		D.FPT.LabY = CellWriter.GetVariableName(D.VariableNames, 0.0R, 0, D.YVar)
 
 		' The list index starts at 0; adding 1 maps it onto FuncName, so list entry 0 reads
 		' FuncName(1).
@@ -68,12 +68,12 @@ Partial Public NotInheritable Class MichaelisMenten
 
 		D.XVar = SpecParser.ReadFirstValue(1, E(3).ParagraphValues(0))
 
-		D.FPT.LabX = CellWriter.ComputeLimit(D.VariableNames, 0.0R, 0, D.XVar)
+		D.FPT.LabX = CellWriter.GetVariableName(D.VariableNames, 0.0R, 0, D.XVar)
 		D.FVar = SpecParser.ReadFirstValue(0, E(91).ParagraphValues(0))
 
 		If D.FVar > 0 Then
 
-			D.FVarName = CellWriter.ComputeLimit(D.VariableNames, 0.0R, 0, D.FVar)
+			D.FVarName = CellWriter.GetVariableName(D.VariableNames, 0.0R, 0, D.FVar)
 
 		End If
 
@@ -81,7 +81,7 @@ Partial Public NotInheritable Class MichaelisMenten
 
 		If D.GVar > 0 Then
 
-			D.GVarName = CellWriter.ComputeLimit(D.VariableNames, 0.0R, 0, D.GVar)
+			D.GVarName = CellWriter.GetVariableName(D.VariableNames, 0.0R, 0, D.GVar)
 
 		End If
 

@@ -211,7 +211,7 @@ Namespace FENBEFEN
 
                     If (_crossTab.Bp(1).Freq.VarNo > 0) Then
                         Profile.ColVar2 = 1
-                        Profile.ColVarString2 = StringTable.GetString(941583) & CellWriter.ComputeLimit(_crossTab.Bp(1).VariableNames, 0, 0, _crossTab.Bp(1).Freq.VarNo)
+                        Profile.ColVarString2 = StringTable.GetString(941583) & CellWriter.GetVariableName(_crossTab.Bp(1).VariableNames, 0, 0, _crossTab.Bp(1).Freq.VarNo)
                     Else
                         Profile.ColVar2 = 0
                         Profile.ColVarString2 = ""
@@ -244,7 +244,7 @@ Namespace FENBEFEN
 
                             If (_crossTab.Bp(1).Freq.VarNo > 0) Then
                                 _heModel.Ptt.Line1a = StringTable.GetString(569377)
-                                _heModel.Ptt.Line1b = CellWriter.ComputeLimit(_crossTab.Bp(1).VariableNames, 0, 0, _crossTab.Bp(1).Freq.VarNo)
+                                _heModel.Ptt.Line1b = CellWriter.GetVariableName(_crossTab.Bp(1).VariableNames, 0, 0, _crossTab.Bp(1).Freq.VarNo)
                             End If
 
                             If _crossTab.Bp(1).NumBreakVars > 0 Then
@@ -253,8 +253,8 @@ Namespace FENBEFEN
 
                             Call NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(894348))
 
-                            _crossTab.RowVarString = CellWriter.ComputeLimit(_crossTab.Bp(1).VariableNames, 0, 0, _crossTab.ByRvars(rowIndex).Var.VarNo)
-                            _crossTab.ColVarString = CellWriter.ComputeLimit(_crossTab.Bp(1).VariableNames, 0, 0, _crossTab.ByCvars(colIndex).Var.VarNo)
+                            _crossTab.RowVarString = CellWriter.GetVariableName(_crossTab.Bp(1).VariableNames, 0, 0, _crossTab.ByRvars(rowIndex).Var.VarNo)
+                            _crossTab.ColVarString = CellWriter.GetVariableName(_crossTab.Bp(1).VariableNames, 0, 0, _crossTab.ByCvars(colIndex).Var.VarNo)
 
                             _crossTab.SectionAddShort = _crossTab.RowVarString & StringTable.GetString(560761) & _crossTab.ColVarString
 

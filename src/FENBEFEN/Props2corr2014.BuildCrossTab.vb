@@ -144,7 +144,7 @@ Partial Public NotInheritable Class Props2corr2014
                 _crossTab.RowVarString = ""
                 If _crossTab.Bp(1).Freq.VarNo > 0 Then
                     _calcState.HasFreqVar = 1
-                    _calcState.FreqVarLabel = StringTable.GetString(941583) & CellWriter.ComputeLimit(_crossTab.Bp(1).VariableNames, 0, 0, _crossTab.Bp(1).Freq.VarNo)
+                    _calcState.FreqVarLabel = StringTable.GetString(941583) & CellWriter.GetVariableName(_crossTab.Bp(1).VariableNames, 0, 0, _crossTab.Bp(1).Freq.VarNo)
                 Else
                     _calcState.HasFreqVar = 0
                     _calcState.FreqVarLabel = ""
@@ -167,14 +167,14 @@ Partial Public NotInheritable Class Props2corr2014
                         ReportSettings.PageLayout.OutputWidth = _crossTab.Bp(1).NumBreaks + 6
                         If _crossTab.Bp(1).Freq.VarNo > 0 Then
                             _document.Ptt.Line1a = StringTable.GetString(569377)
-                            _document.Ptt.Line1b = CellWriter.ComputeLimit(_crossTab.Bp(1).VariableNames, 0, 0, _crossTab.Bp(1).Freq.VarNo)
+                            _document.Ptt.Line1b = CellWriter.GetVariableName(_crossTab.Bp(1).VariableNames, 0, 0, _crossTab.Bp(1).Freq.VarNo)
                         End If
                         If _crossTab.Bp(1).NumBreakVars > 0 Then
                             _document.Ptt.Line2a = StringTable.GetString(796394)
                         End If
                         NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(1068505))
-                        _crossTab.RowVarString = CellWriter.ComputeLimit(_crossTab.Bp(1).VariableNames, 0, 0, _crossTab.ByRvars(rowIndex).Var.VarNo)
-                        _crossTab.ColVarString = CellWriter.ComputeLimit(_crossTab.Bp(1).VariableNames, 0, 0, _crossTab.ByCvars(colIndex).Var.VarNo)
+                        _crossTab.RowVarString = CellWriter.GetVariableName(_crossTab.Bp(1).VariableNames, 0, 0, _crossTab.ByRvars(rowIndex).Var.VarNo)
+                        _crossTab.ColVarString = CellWriter.GetVariableName(_crossTab.Bp(1).VariableNames, 0, 0, _crossTab.ByCvars(colIndex).Var.VarNo)
                         _crossTab.SectionAddShort = _crossTab.RowVarString & StringTable.GetString(560761) & _crossTab.ColVarString
                         CalculateCrossTab()
                         If _crossTab.ErrorFlag <> 0 Then

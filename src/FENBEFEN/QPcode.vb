@@ -151,7 +151,7 @@ Public NotInheritable Class QPcode
 
         k = 1
         For iVar = 1 To nvarV
-            StrRow(iVar) = Trim(CellWriter.ComputeLimit(ObjOutTyp, 0, 0, iVarSoln(iVar)))
+            StrRow(iVar) = Trim(CellWriter.GetVariableName(ObjOutTyp, 0, 0, iVarSoln(iVar)))
             VariableInfos(iVar).VarNo = iVarSoln(iVar)
             If VariableInfos(iVar).VarNo > k Then k = VariableInfos(iVar).VarNo
         Next
@@ -170,7 +170,7 @@ Public NotInheritable Class QPcode
 
         k = 1
         For iLoop = 1 To iNumMaxM
-            QuadVarNames(iLoop) = Trim(CellWriter.ComputeLimit(ObjOutTyp, 0, 0, IntVar(iLoop)))
+            QuadVarNames(iLoop) = Trim(CellWriter.GetVariableName(ObjOutTyp, 0, 0, IntVar(iLoop)))
             FormatAssign(iLoop).VarNo = IntVar(iLoop)
             If FormatAssign(iLoop).VarNo > k Then k = FormatAssign(iLoop).VarNo
         Next

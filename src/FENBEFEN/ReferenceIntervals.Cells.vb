@@ -162,11 +162,11 @@ Partial Public NotInheritable Class ReferenceIntervals
     ''' transformed tables), its break group (0 is every group) and the frequency variable.
     ''' </summary>
     Private Sub ApplyTitles()
-        Dim frequencyName As String = If(_valueInfo.VarNo > 0, CellWriter.ComputeLimit(_factorIndex, 0, 0, _valueInfo.VarNo), "")
+        Dim frequencyName As String = If(_valueInfo.VarNo > 0, CellWriter.GetVariableName(_factorIndex, 0, 0, _valueInfo.VarNo), "")
         For row As Integer = 1 To _rowCount
             With _factors2(row).Var
-                Dim title As String = CellWriter.ComputeLimit(_factorIndex, 0, 0, .VarNo)
-                Dim transformed As String = CellWriter.ComputeLimit(_factorIndex, .addconstant, .powertrans, .VarNo)
+                Dim title As String = CellWriter.GetVariableName(_factorIndex, 0, 0, .VarNo)
+                Dim transformed As String = CellWriter.GetVariableName(_factorIndex, .addconstant, .powertrans, .VarNo)
                 For column As Integer = 0 To _intervalCount
                     Dim level As String = If(column = 0, StringTable.GetString(553682), ColumnWriter.FormatLevels(column, _breakParameter, _factors, _cellMatrix, _factorIndex, _factorIndex))
                     With _cells(row, column)

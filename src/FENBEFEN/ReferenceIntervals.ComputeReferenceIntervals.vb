@@ -95,7 +95,7 @@ Partial Public NotInheritable Class ReferenceIntervals
             If IsNumeric(_cellTypes(5).ParagraphValues(0)) Then
                 LimitValue = MathHelper.ToNumber(_cellTypes(5).ParagraphValues(0))
             End If
-            _dataSetName = CellWriter.ComputeLimit(-1, LimitValue, _cellTypes(4).ParagraphValues(0), 1)
+            _dataSetName = CellWriter.GetVariableName(-1, LimitValue, _cellTypes(4).ParagraphValues(0), 1)
         End If
 
         _valueInfo.VarNo = SpecParser.ReadFirstValue(0, _cellTypes(3).ParagraphValues(0))

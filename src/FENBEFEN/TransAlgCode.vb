@@ -148,7 +148,7 @@ Public NotInheritable Class TransAlgCode
             With VariableInfos(i)
                 .VarNo = ConstrVarList(iv)
                 If .VarNo > NumVars Then NumVars = .VarNo
-                CT6_VarNames(i) = Trim(CellWriter.ComputeLimit(DefaultDec, 0, 0, ConstrVarList(iv)))
+                CT6_VarNames(i) = Trim(CellWriter.GetVariableName(DefaultDec, 0, 0, ConstrVarList(iv)))
             End With
         Next
         i += 1
@@ -157,7 +157,7 @@ Public NotInheritable Class TransAlgCode
             .VarNo = TotalVarNum
             TotalNum = i
             If .VarNo > NumVars Then NumVars = .VarNo
-            CT6_VarNames(i) = Trim(CellWriter.ComputeLimit(DefaultDec, 0, 0, TotalVarNum))
+            CT6_VarNames(i) = Trim(CellWriter.GetVariableName(DefaultDec, 0, 0, TotalVarNum))
         End With
         i += 1
         CT6_VarType(i) = 10
@@ -165,7 +165,7 @@ Public NotInheritable Class TransAlgCode
             .VarNo = TypeVarNum
             TypeNum = i
             If .VarNo > NumVars Then NumVars = .VarNo
-            CT6_VarNames(i) = Trim(CellWriter.ComputeLimit(DefaultDec, 0, 0, TypeVarNum))
+            CT6_VarNames(i) = Trim(CellWriter.GetVariableName(DefaultDec, 0, 0, TypeVarNum))
             .InternalType = Enums._InternalType.Text
         End With
         i += 1
@@ -175,7 +175,7 @@ Public NotInheritable Class TransAlgCode
                 .VarNo = LabelVarNum
                 LabelNum = i
                 If .VarNo > NumVars Then NumVars = .VarNo
-                CT6_VarNames(i) = Trim(CellWriter.ComputeLimit(DefaultDec, 0, 0, .VarNo))
+                CT6_VarNames(i) = Trim(CellWriter.GetVariableName(DefaultDec, 0, 0, .VarNo))
                 .InternalType = Enums._InternalType.Text
             End With
         End If

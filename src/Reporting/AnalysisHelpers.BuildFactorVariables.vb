@@ -182,7 +182,7 @@ Partial Module AnalysisHelpers
         For vt = 1 To WhatType.NumYVars
             With Formula(vt)
                 .Var.Format = CellWriter.GetFormat(.Var.VarNo)
-                .VarName = CellWriter.ComputeLimit(0, 0, 0, .Var.VarNo)
+                .VarName = CellWriter.GetVariableName(0, 0, 0, .Var.VarNo)
                 .VarLabel = CellWriter.GetLabel(.Var.VarNo)
                 If mr > 0 Then
                     .Var.NumMissing = mr

@@ -224,7 +224,7 @@ Partial Friend NotInheritable Class AnalysisState
         ' Only VarNo, VarName and VarLabel are set, which is all FormatFactor needs here to build
         ' the suffix.
         targetFactor.Var.VarNo = _targetVarNo
-        targetFactor.VarName = CellWriter.ComputeLimit(0, 0, 0, _targetVarNo)
+        targetFactor.VarName = CellWriter.GetVariableName(0, 0, 0, _targetVarNo)
         targetFactor.VarLabel = CellWriter.GetVarLabel(_targetVarNo)
         _suffix = ColumnWriter.FormatFactor(targetFactor, Level, 0)
 

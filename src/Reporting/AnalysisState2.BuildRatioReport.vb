@@ -245,7 +245,7 @@ Partial Friend NotInheritable Class AnalysisState2
                     _sheet.Ptt.Line1b = ErrorText
                     If SecondaryValueKind.VarNo > 0 Then
                         _sheet.Ptt.Line2a = StringTable.GetString(1296018)
-                        _sheet.Ptt.Line2b = CellWriter.ComputeLimit(Cell, 0.0, 0, SecondaryValueKind.VarNo)
+                        _sheet.Ptt.Line2b = CellWriter.GetVariableName(Cell, 0.0, 0, SecondaryValueKind.VarNo)
                         _sheet.Ptt.Line3a = StringTable.GetString(1296047)
                         _sheet.Ptt.Line3b = AxisLabel
                     End If

@@ -74,7 +74,7 @@ Namespace Reporting
             ' text.
             If Strata > 0 Then
                 ReportPrinter.WriteBlankLine(_sheet)
-                ReportPrinter.WriteCells(StringTable.GetString(1298255) & CellWriter.ComputeLimit(Cell, 0.0, 0, Strata) & StringTable.GetString(1298346), 0, _sheet)
+                ReportPrinter.WriteCells(StringTable.GetString(1298255) & CellWriter.GetVariableName(Cell, 0.0, 0, Strata) & StringTable.GetString(1298346), 0, _sheet)
             End If
 
             ReportPrinter.WriteBlankLine(_sheet)

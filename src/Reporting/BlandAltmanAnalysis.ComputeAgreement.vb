@@ -32,8 +32,8 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
 		_minValue.InternalType = _InternalType.Numeric
 		_stepValue.InternalType = _InternalType.Numeric
 
-		_analysis.VarName1 = CellWriter.ComputeLimit(_variableLabels, 0, 0, _columnWidths(1))
-		_analysis.VarName2 = CellWriter.ComputeLimit(_variableLabels, 0, 0, _rowHeights(1))
+		_analysis.VarName1 = CellWriter.GetVariableName(_variableLabels, 0, 0, _columnWidths(1))
+		_analysis.VarName2 = CellWriter.GetVariableName(_variableLabels, 0, 0, _rowHeights(1))
 
 		' Each row adds at most one new subject, so the name index never exceeds NumRows. The list
 		' starts empty on each call, so NumSubjects must be zero on entry for the indices to

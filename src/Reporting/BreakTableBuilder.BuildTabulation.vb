@@ -197,7 +197,7 @@ Namespace Reporting
                             ' The frequency line is set only when a frequency variable was given.
                             If BreakParams(1).Freq.VarNo > 0 Then
                                 Header.Ptt.Line1a = StringTable.GetString(569377)
-                                Header.Ptt.Line1b = CellWriter.ComputeLimit(BreakParams(1).VariableNames, 0, 0, BreakParams(1).Freq.VarNo)
+                                Header.Ptt.Line1b = CellWriter.GetVariableName(BreakParams(1).VariableNames, 0, 0, BreakParams(1).Freq.VarNo)
                             End If
                             If BreakParams(1).NumBreakVars > 0 Then
                                 Header.Ptt.Line2a = StringTable.GetString(796394)
@@ -206,10 +206,10 @@ Namespace Reporting
                                 NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(1068505))
                             End With
                             Header.Ptt.Line3a = StringTable.GetString(670672)
-                            Comment = CellWriter.ComputeLimit(BreakParams(1).VariableNames, 0, 0, ColumnFactors(Left).Var.VarNo)
+                            Comment = CellWriter.GetVariableName(BreakParams(1).VariableNames, 0, 0, ColumnFactors(Left).Var.VarNo)
                             Header.Ptt.Line3b = Comment
                             Header.Ptt.Line4a = StringTable.GetString(670901)
-                            Unit = CellWriter.ComputeLimit(BreakParams(1).VariableNames, 0, 0, RowFactors(CurrentRow).Var.VarNo)
+                            Unit = CellWriter.GetVariableName(BreakParams(1).VariableNames, 0, 0, RowFactors(CurrentRow).Var.VarNo)
                             Header.Ptt.Line4b = Unit
                             ' The heading is the column variable name, then the separator, then
                             ' the row variable name.

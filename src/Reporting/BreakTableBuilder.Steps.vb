@@ -131,7 +131,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
         Left = block.Column + 1
         Right = block.Column + block.ColumnCount
         Factors(1).Var.VarNo = Left
-        Factors(1).VarName = CellWriter.ComputeLimit(0, 0, 0, Left)
+        Factors(1).VarName = CellWriter.GetVariableName(0, 0, 0, Left)
         Factors(2).VarName = ""
         BreakParams(1).NumBreaks = 0
         ReDim SourceGrid(2, block.RowCount * (block.ColumnCount - 1))
@@ -150,7 +150,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
                 BreakParams(1).NumBreaks += 1
                 SourceGrid(1, BreakParams(1).NumBreaks) = CStr(label)
                 CellGrid(1, BreakParams(1).NumBreaks) = Row
-                SourceGrid(2, BreakParams(1).NumBreaks) = CellWriter.ComputeLimit(0, 0, 0, Column)
+                SourceGrid(2, BreakParams(1).NumBreaks) = CellWriter.GetVariableName(0, 0, 0, Column)
                 CellGrid(2, BreakParams(1).NumBreaks) = Column
                 Weights(BreakParams(1).NumBreaks) = CDbl(count)
             Next Column

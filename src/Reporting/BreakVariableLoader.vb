@@ -44,7 +44,7 @@ Namespace Reporting
                     ' copied.
                     CellWriter.SortMissing(FactorList(Breaks.NumBreakVars).Var)
                     CellWriter.PrepareFactor(FactorList(Breaks.NumBreakVars))
-                    FactorList(Breaks.NumBreakVars).VarName = CellWriter.ComputeLimit(Breaks.VariableNames, 0, 0, .Var.VarNo)
+                    FactorList(Breaks.NumBreakVars).VarName = CellWriter.GetVariableName(Breaks.VariableNames, 0, 0, .Var.VarNo)
                     FactorList(Breaks.NumBreakVars).VarLabel = CellWriter.GetVarLabel(.Var.VarNo)
                 End With
             Next
@@ -91,7 +91,7 @@ Namespace Reporting
 
                     CellWriter.SortMissing(FactorList(Breaks.NumBreakVars).Var)
                     CellWriter.PrepareFactor(FactorList(Breaks.NumBreakVars))
-                    FactorList(Breaks.NumBreakVars).VarName = CellWriter.ComputeLimit(Breaks.VariableNames, 0, 0, .Var.VarNo)
+                    FactorList(Breaks.NumBreakVars).VarName = CellWriter.GetVariableName(Breaks.VariableNames, 0, 0, .Var.VarNo)
                     FactorList(Breaks.NumBreakVars).VarLabel = CellWriter.GetVarLabel(.Var.VarNo)
                 End With
             Next
@@ -134,7 +134,7 @@ Namespace Reporting
                     End If
                     CellWriter.SortMissing(FactorList(Breaks.NumBreakVars).Var)
                     CellWriter.PrepareFactor(FactorList(Breaks.NumBreakVars))
-                    FactorList(Breaks.NumBreakVars).VarName = CellWriter.ComputeLimit(Breaks.VariableNames, 0, 0, .Var.VarNo)
+                    FactorList(Breaks.NumBreakVars).VarName = CellWriter.GetVariableName(Breaks.VariableNames, 0, 0, .Var.VarNo)
                     FactorList(Breaks.NumBreakVars).VarLabel = CellWriter.GetVarLabel(.Var.VarNo)
                 End With
             Next
@@ -245,7 +245,7 @@ Namespace Reporting
             For rk = 1 To Breaks.NumYVars
                 With FactorList(rk)
                     .Var.Format = CellWriter.GetVfmt(.Var.VarNo)
-                    .VarName = CellWriter.ComputeLimit(0, 0, 0, .Var.VarNo)
+                    .VarName = CellWriter.GetVariableName(0, 0, 0, .Var.VarNo)
                     .VarLabel = CellWriter.GetVarLabel(.Var.VarNo)
                     If nmissing > 0 Then
                         .Var.NumMissing = nmissing
@@ -298,7 +298,7 @@ Namespace Reporting
             For rk = 1 To Breaks.NumYVars
                 With FactorList(rk)
                     .Var.Format = CellWriter.GetVfmt(.Var.VarNo)
-                    .VarName = CellWriter.ComputeLimit(0, 0, 0, .Var.VarNo)
+                    .VarName = CellWriter.GetVariableName(0, 0, 0, .Var.VarNo)
                     .VarLabel = CellWriter.GetVarLabel(.Var.VarNo)
                     If nmissing > 0 Then
                         .Var.NumMissing = nmissing
@@ -431,7 +431,7 @@ Namespace Reporting
             For rk = 1 To Breaks.NumYVars
                 With FactorList(rk)
                     .Var.Format = CellWriter.GetVfmt(.Var.VarNo)
-                    .VarName = CellWriter.ComputeLimit(0, 0, 0, .Var.VarNo)
+                    .VarName = CellWriter.GetVariableName(0, 0, 0, .Var.VarNo)
                     .VarLabel = CellWriter.GetVarLabel(.Var.VarNo)
                     If nmissing > 0 Then
                         .Var.NumMissing = nmissing

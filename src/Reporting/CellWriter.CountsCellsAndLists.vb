@@ -29,14 +29,14 @@ Partial Module CellWriter
     ''' </summary>
     Function CheckVariable(ByVal varNo As Integer, ByVal rowLimit As Integer, ByVal title As String) As Integer
         If varNo < 1 OrElse CountObservations(varNo, rowLimit) > 0 Then Return MsgBoxResult.Yes
-        Return MsgBox(ComputeLimit(0, 0, 0, varNo), MsgBoxStyle.YesNo Or MsgBoxStyle.Question, title)
+        Return MsgBox(GetVariableName(0, 0, 0, varNo), MsgBoxStyle.YesNo Or MsgBoxStyle.Question, title)
     End Function
 
     ''' <summary>The names of the variables indices(1 To count) as nameOption asks, in a list.</summary>
     Function BuildVariableList(ByVal count As Integer, ByRef indices() As Integer, ByVal nameOption As Integer, ByVal addConstant As Integer, ByVal power As Integer) As String
         Dim names As New List(Of String)
         For i As Integer = 1 To Math.Min(count, UBound(indices))
-            names.Add(ComputeLimit(nameOption, addConstant, power, indices(i)))
+            names.Add(GetVariableName(nameOption, addConstant, power, indices(i)))
         Next
         Return String.Join(", ", names)
     End Function

@@ -308,7 +308,7 @@ Partial Module CellWriter
     Sub PrepareFactor(ByRef factor As Factors.FactorType)
         PrepareVariable(factor.Var)
         If factor.Var.VarNo < 1 Then Exit Sub
-        If factor.VarName = "" Then factor.VarName = ComputeLimit(0, 0, 0, factor.Var.VarNo)
+        If factor.VarName = "" Then factor.VarName = GetVariableName(0, 0, 0, factor.Var.VarNo)
         If factor.VarLabel = "" Then factor.VarLabel = GetVarLabel(factor.Var.VarNo)
     End Sub
 

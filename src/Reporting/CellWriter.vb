@@ -203,7 +203,7 @@ Partial Module CellWriter
     ''' 2 the name with the label in brackets, any other value the name. With nameOption -1 it is
     ''' the power transformation (power, addConstant) written around x.
     ''' </summary>
-    Function ComputeLimit(ByVal nameOption As Integer, ByVal addConstant As Double, ByVal power As Integer, ByVal varNo As Integer) As String
+    Function GetVariableName(ByVal nameOption As Integer, ByVal addConstant As Double, ByVal power As Integer, ByVal varNo As Integer) As String
         If nameOption = -1 Then Return TransformLabel(power, addConstant, "x")
         If varNo < 1 Then Return ""
         If ReportSettings.Columns Is Nothing OrElse varNo > UBound(ReportSettings.Columns) Then RefreshNames()

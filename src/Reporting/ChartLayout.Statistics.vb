@@ -40,7 +40,7 @@ Partial Friend NotInheritable Class ChartLayout
 
         Labels = New String(Spacing) {}
         For _rowIndex = 1 To Spacing
-            Labels(_rowIndex) = Trim(CellWriter.ComputeLimit(0, 0, 0, Values(_rowIndex).VarNo))
+            Labels(_rowIndex) = Trim(CellWriter.GetVariableName(0, 0, 0, Values(_rowIndex).VarNo))
             ' Entries is indexed by VarNo, so it is sized to the largest VarNo in use.
             If ColumnCount2 < Values(_rowIndex).VarNo Then
                 ColumnCount2 = Values(_rowIndex).VarNo

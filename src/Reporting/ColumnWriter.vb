@@ -9,11 +9,11 @@ Partial Module ColumnWriter
     '---------------------------------------------------------------- names
 
     ''' <summary>
-    ''' The name of a factor's variable as nameOption asks (CellWriter.ComputeLimit): 1 its label
+    ''' The name of a factor's variable as nameOption asks (CellWriter.GetVariableName): 1 its label
     ''' (or name), 2 the name with the label, anything else the name.
     ''' </summary>
     Function FormatFactor(ByRef factor As Factors.FactorType, ByVal nameOption As Integer, ByVal width As Integer) As String
-        Dim name As String = If(factor.VarName <> "", factor.VarName, CellWriter.ComputeLimit(0, 0, 0, factor.Var.VarNo))
+        Dim name As String = If(factor.VarName <> "", factor.VarName, CellWriter.GetVariableName(0, 0, 0, factor.Var.VarNo))
         Dim label As String = If(factor.VarLabel <> "", factor.VarLabel, CellWriter.GetVarLabel(factor.Var.VarNo))
         Dim text As String
         Select Case nameOption
@@ -73,7 +73,7 @@ Partial Module ColumnWriter
     ''' </summary>
     Sub FindGroupValue(ByRef factors() As Factors.FactorType, ByVal varNo As Integer, ByVal start As Integer, ByRef position As Integer)
         position = 0
-        If CellWriter.ComputeLimit(0, 0, 0, varNo) = "" Then Exit Sub
+        If CellWriter.GetVariableName(0, 0, 0, varNo) = "" Then Exit Sub
         factors(1) = New Factors.FactorType
         factors(1).Var.VarNo = varNo
         ResolveVariable(factors(1))

@@ -123,7 +123,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
         ReDim ValueEntries(Path)
         For Bank = 1 To Path
             NormalizedValues(Bank) = RandomSource.NextRandom()
-            ColumnLabels(Bank) = Trim(CellWriter.ComputeLimit(Port, 0, 0, LabelIndices(Bank)))
+            ColumnLabels(Bank) = Trim(CellWriter.GetVariableName(Port, 0, 0, LabelIndices(Bank)))
             ValueEntries(Bank).VarNo = LabelIndices(Bank)
             If Width < LabelIndices(Bank) Then Width = LabelIndices(Bank)
         Next
@@ -131,7 +131,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
         ReDim SubtitleLines(Width)
         For Bank = 1 To Path
             TitleLines(LabelIndices(Bank)) = ColumnLabels(Bank)
-            SubtitleLines(LabelIndices(Bank)) = Trim(CellWriter.ComputeLimit(0, 0, 0, LabelIndices(Bank)))
+            SubtitleLines(LabelIndices(Bank)) = Trim(CellWriter.GetVariableName(0, 0, 0, LabelIndices(Bank)))
         Next
         ReDim LowerBounds2(OffsetEnd)
         ReDim MinimaValues(OffsetEnd)

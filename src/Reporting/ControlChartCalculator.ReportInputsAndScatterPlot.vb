@@ -169,7 +169,7 @@ RecErrMess:
             ValueRecordA.VarNo = IndexesA(Offset)
             ValueRecordA.InternalType = FENBEFEN.Enums._InternalType.Numeric
 
-            Me.FooterText = CellWriter.ComputeLimit(Direction, 0.0#, 0, IndexesA(Offset))
+            Me.FooterText = CellWriter.GetVariableName(Direction, 0.0#, 0, IndexesA(Offset))
 
             Tag = ""
             ' The array is sized to the row count because each row adds at most one value. Index 0

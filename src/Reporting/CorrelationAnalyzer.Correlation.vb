@@ -20,8 +20,8 @@ Namespace Reporting
 			XVariable.InternalType = FENBEFEN.Enums._InternalType.Numeric
 			DiffVariable.InternalType = FENBEFEN.Enums._InternalType.Numeric
 
-			XStatisticsText = CellWriter.ComputeLimit(RunningCount, 0, 0, XColumns(ItemIndex))
-			YStatisticsText = CellWriter.ComputeLimit(RunningCount, 0, 0, YColumns(ItemIndex))
+			XStatisticsText = CellWriter.GetVariableName(RunningCount, 0, 0, XColumns(ItemIndex))
+			YStatisticsText = CellWriter.GetVariableName(RunningCount, 0, 0, YColumns(ItemIndex))
 
 			' Arrays are filled from index 1 up to the pair count, so index 0 stays unused and
 			' LastRow is the most any run can fill.

@@ -178,7 +178,7 @@ Friend NotInheritable Class CorrelationReport2
         maxVarNo = 0
 
         For itemIndex = 1 To totalVars
-            labels(itemIndex) = Trim(CellWriter.ComputeLimit(labelOption, 0.0#, 0, varList(itemIndex)))
+            labels(itemIndex) = Trim(CellWriter.GetVariableName(labelOption, 0.0#, 0, varList(itemIndex)))
             varTypes(itemIndex).VarNo = varList(itemIndex)
             If maxVarNo < varList(itemIndex) Then
                 maxVarNo = varList(itemIndex)

@@ -122,14 +122,14 @@ Partial Friend NotInheritable Class CurveFitter
 
         'Analysis
         Me.SelectedIndex = SpecParser.ReadFirstValue(1, TableRows(1).ParagraphValues(0))
-        FitSettings.FPT.LabY = CellWriter.ComputeLimit(LastRow, 0, 0, SelectedIndex)
+        FitSettings.FPT.LabY = CellWriter.GetVariableName(LastRow, 0, 0, SelectedIndex)
         ' The panel index is zero-based, and the 1 is added so it indexes the 1-based ModelNames
         ' list.
         FitSettings.FPT.YTransNo = TableRows(2).ParagraphValues(0) + 1
         FitSettings.FPT.LabTranY = ValueFormatter.ResolveLabel(0, ModelNames(FitSettings.FPT.YTransNo), StringTable.GetString(3922), FitSettings.FPT.LabY)
 
         Me.TrendCode = SpecParser.ReadFirstValue(1, TableRows(3).ParagraphValues(0))
-        FitSettings.FPT.LabX = CellWriter.ComputeLimit(LastRow, 0, 0, TrendCode)
+        FitSettings.FPT.LabX = CellWriter.GetVariableName(LastRow, 0, 0, TrendCode)
         ' The X side always uses code 6, and its transformed label is the raw label. When Y also
         ' uses 6, the transformed-scale outputs are switched off further down.
         FitSettings.FPT.XTransNo = 6

@@ -85,7 +85,7 @@ Partial Friend NotInheritable Class CurveFitter2
         Decimals = CInt(ParamRecords(52).ParagraphValues(0))
 
         With FitType.FPT
-            .LabY = CellWriter.ComputeLimit(Decimals, 0, 0, LabelIndex)
+            .LabY = CellWriter.GetVariableName(Decimals, 0, 0, LabelIndex)
             ' The stored setting is zero-based, and the +1 makes it index Descriptions(1..7). A
             ' setting of 0 gives 1, and a setting of 6 gives 7. A setting outside 0..6 indexes
             ' past the filled descriptions.
@@ -97,7 +97,7 @@ Partial Friend NotInheritable Class CurveFitter2
         ParamLow = SpecParser.ReadFirstValue(1, ParamRecords(3).ParagraphValues(0))
 
         With FitType.FPT
-            .LabX = CellWriter.ComputeLimit(Decimals, 0, 0, ParamLow)
+            .LabX = CellWriter.GetVariableName(Decimals, 0, 0, ParamLow)
             .XTransNo = CInt(ParamRecords(4).ParagraphValues(0) + 1) 'X Transformation Number
             .LabTranX = ValueFormatter.ResolveLabel(0, Descriptions(.XTransNo), StringTable.GetString(3922), .LabX)
         End With

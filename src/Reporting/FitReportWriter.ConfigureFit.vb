@@ -13,12 +13,12 @@ Partial Friend NotInheritable Class FitReportWriter
         LoadDisplayFormats(CF)
 #Region "Plot set up"
 		CF.FPT.YVar = CF.YVar
-		CF.FPT.LabY = CellWriter.ComputeLimit(CF.VariableNames, 0, 0, CF.YVar)
+		CF.FPT.LabY = CellWriter.GetVariableName(CF.VariableNames, 0, 0, CF.YVar)
 		' The stored list index is zero-based, while FuncSym is indexed from one.
 		CF.FPT.YTransNo = Sections(2).Values(0) + 1
 		CF.FPT.LabTranY = ValueFormatter.ResolveLabel(0, CF.FuncSym(CF.FPT.YTransNo), StringTable.GetString(3922), CF.FPT.LabY)
 		CF.FPT.XVar = CF.XVar
-		CF.FPT.LabX = CellWriter.ComputeLimit(CF.VariableNames, 0, 0, CF.XVar)
+		CF.FPT.LabX = CellWriter.GetVariableName(CF.VariableNames, 0, 0, CF.XVar)
         CF.FPT.XTransNo = 6
 		CF.FPT.LabTranX = CF.FPT.LabX
 		Select Case CF.FPT.ModelClass

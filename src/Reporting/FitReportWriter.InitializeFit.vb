@@ -21,12 +21,12 @@ Partial Friend NotInheritable Class FitReportWriter
         With FittingVars
 
             .FPT.YVar = .YVar
-            .FPT.LabY = CellWriter.ComputeLimit(.VariableNames, 0, 0, .YVar)
+            .FPT.LabY = CellWriter.GetVariableName(.VariableNames, 0, 0, .YVar)
             .FPT.YTransNo = 6
             .FPT.LabTranY = ValueFormatter.ResolveLabel(0, .FuncSym(.FPT.YTransNo), StringTable.GetString(3922), .FPT.LabY)
 
             .FPT.XVar = .XVar
-            .FPT.LabX = CellWriter.ComputeLimit(.VariableNames, 0, 0, .XVar)
+            .FPT.LabX = CellWriter.GetVariableName(.VariableNames, 0, 0, .XVar)
             .FPT.XTransNo = 6
             .FPT.LabTranX = .FPT.LabX
             .FPT.ModelClass = 2

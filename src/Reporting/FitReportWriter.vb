@@ -11,12 +11,12 @@ Partial Friend NotInheritable Class FitReportWriter
     Private Sub LoadSettings(ByRef d As FitModels.CFitType)
         LoadDisplayFormats(d)
         d.FPT.YVar = d.YVar
-        d.FPT.LabY = CellWriter.ComputeLimit(d.VariableNames, 0.0R, 0, d.YVar)
+        d.FPT.LabY = CellWriter.GetVariableName(d.VariableNames, 0.0R, 0, d.YVar)
         ' The stored choice counts from zero; adding 1 gives the transform number used by FuncSym.
         d.FPT.YTransNo = Sections(2).Values(0) + 1
         d.FPT.LabTranY = ValueFormatter.ResolveLabel(0, d.FuncSym(d.FPT.YTransNo), StringTable.GetString(3922), d.FPT.LabY)
         d.FPT.XVar = d.XVar
-        d.FPT.LabX = CellWriter.ComputeLimit(d.VariableNames, 0.0R, 0, d.XVar)
+        d.FPT.LabX = CellWriter.GetVariableName(d.VariableNames, 0.0R, 0, d.XVar)
         d.FPT.XTransNo = 6 'X
         d.FPT.LabTranX = d.FPT.LabX
 

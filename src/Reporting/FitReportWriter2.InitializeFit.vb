@@ -15,11 +15,11 @@ Partial Friend NotInheritable Class FitReportWriter2
         LoadFormatsAndVariables(FrmF)
 
         FrmF.FPT.YVar = FrmF.YVar
-        FrmF.FPT.LabY = CellWriter.ComputeLimit(FrmF.VariableNames, 0.0, 0, FrmF.YVar)
+        FrmF.FPT.LabY = CellWriter.GetVariableName(FrmF.VariableNames, 0.0, 0, FrmF.YVar)
         FrmF.FPT.YTransNo = 6
         FrmF.FPT.LabTranY = ValueFormatter.ResolveLabel(0, FrmF.FuncSym(FrmF.FPT.YTransNo), StringTable.GetString(3922), FrmF.FPT.LabY)
         FrmF.FPT.XVar = FrmF.XVar
-        FrmF.FPT.LabX = CellWriter.ComputeLimit(FrmF.VariableNames, 0.0, 0, FrmF.XVar)
+        FrmF.FPT.LabX = CellWriter.GetVariableName(FrmF.VariableNames, 0.0, 0, FrmF.XVar)
         FrmF.FPT.XTransNo = 6
         FrmF.FPT.LabTranX = FrmF.FPT.LabX
 

@@ -16,14 +16,14 @@ Partial Friend NotInheritable Class FitReportWriter2
         LoadFormatsAndVariables(d)
 
         d.FPT.YVar = d.YVar
-        d.FPT.LabY = CellWriter.ComputeLimit(d.VariableNames, 0, 0, d.YVar)
+        d.FPT.LabY = CellWriter.GetVariableName(d.VariableNames, 0, 0, d.YVar)
         ' The sheet holds a zero-based choice, and adding 1 makes it a one-based index into
         ' FuncSym.
         d.FPT.YTransNo = Cells(2).Values(0) + 1
         d.FPT.LabTranY = ValueFormatter.ResolveLabel(0, d.FuncSym(d.FPT.YTransNo) _
              , StringTable.GetString(3922), d.FPT.LabY)
         d.FPT.XVar = d.XVar
-        d.FPT.LabX = CellWriter.ComputeLimit(d.VariableNames, 0, 0, d.XVar)
+        d.FPT.LabX = CellWriter.GetVariableName(d.VariableNames, 0, 0, d.XVar)
 
         ' Set default values for fit parameters
         d.FPT.XTransNo = 6

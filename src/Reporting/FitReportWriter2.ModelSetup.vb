@@ -4,7 +4,7 @@ Partial Friend NotInheritable Class FitReportWriter2
         
         LoadFormatsAndVariables(d)
         d.FPT.YVar = d.YVar
-        d.FPT.LabY = CellWriter.ComputeLimit( _
+        d.FPT.LabY = CellWriter.GetVariableName( _
             d.VariableNames, 0, 0, d.YVar)
         ' The cell holds a zero-based choice, shifted by one to give the transformation number; 6
         ' is the identity code, as tested further down.
@@ -14,7 +14,7 @@ Partial Friend NotInheritable Class FitReportWriter2
             d.FPT.LabY)
         
         d.FPT.XVar = d.XVar
-        d.FPT.LabX = CellWriter.ComputeLimit( _
+        d.FPT.LabX = CellWriter.GetVariableName( _
             d.VariableNames, 0, 0, d.XVar)
         d.FPT.XTransNo = 6
         d.FPT.LabTranX = d.FPT.LabX

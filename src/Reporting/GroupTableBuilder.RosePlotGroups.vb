@@ -79,7 +79,7 @@ Friend NotInheritable Partial Class GroupTableBuilder
 					ReDim parms.GroupName(1)
 
 					If _options.GroupVar > 0 Then _
-					   TextBlock.GroupLabel = CellWriter.ComputeLimit(Columns, 0, 0, ScatterPlots(1).PD.GroupVars(1))
+					   TextBlock.GroupLabel = CellWriter.GetVariableName(Columns, 0, 0, ScatterPlots(1).PD.GroupVars(1))
 
 					ProgressReporter.ResizeGroups(ScatterPlots(1).PD.NumGroups, ScatterPlots(1).PD.MaxGroupVars, ScatterPlots(1).PD.GroupVars, ScatterPlots(1).PD.NumGroupVars, _sections)
 					LastRow = 0

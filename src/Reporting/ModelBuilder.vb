@@ -248,7 +248,7 @@ Module ModelBuilder
         ReDim factors(count)
         For termIndex = 1 To count
             factors(termIndex).Var.VarNo = columns(termIndex)
-            factors(termIndex).VarName = CellWriter.ComputeLimit(0, 0.0#, 0, factors(termIndex).Var.VarNo)
+            factors(termIndex).VarName = CellWriter.GetVariableName(0, 0.0#, 0, factors(termIndex).Var.VarNo)
             factors(termIndex).VarLabel = CellWriter.GetVarLabel(factors(termIndex).Var.VarNo)
 
             factors(termIndex).C_Type = termTypes(termIndex)

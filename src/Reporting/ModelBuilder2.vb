@@ -110,7 +110,7 @@ Namespace Reporting
 			ReDim F(V)
 			For Lin = 1 To V
 				F(Lin).Var.VarNo = varNos(Lin)
-				F(Lin).VarName = CellWriter.ComputeLimit(0, 0.0#, 0, F(Lin).Var.VarNo)
+				F(Lin).VarName = CellWriter.GetVariableName(0, 0.0#, 0, F(Lin).Var.VarNo)
 				F(Lin).VarLabel = CellWriter.VariableLabel(F(Lin).Var.VarNo)
 				F(Lin).C_Type = lev(Lin)
 				' Entries never assigned hold Nothing, whose Len is 0, so those factors get
@@ -218,7 +218,7 @@ Namespace Reporting
 			ReDim F(V)
 			For Lin = 1 To V
 				F(Lin).Var.VarNo = varNos(Lin)
-				F(Lin).VarName = CellWriter.ComputeLimit(0, 0.0#, 0, F(Lin).Var.VarNo)
+				F(Lin).VarName = CellWriter.GetVariableName(0, 0.0#, 0, F(Lin).Var.VarNo)
 				F(Lin).VarLabel = CellWriter.VariableLabel(F(Lin).Var.VarNo)
 				F(Lin).C_Type = lev(Lin)
 				If Len(xref(Lin)) = 0 Then

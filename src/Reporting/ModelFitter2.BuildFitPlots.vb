@@ -79,13 +79,13 @@ Partial Friend NotInheritable Class ModelFitter2
             OutputMode = 2
         End If
         ModelIndex = SpecParser.ReadFirstValue(1, ScoreItems(1).ParagraphValues(0))
-        FitParameters.FPT.LabY = CellWriter.ComputeLimit(SignFlag, 0, 0, ModelIndex)
+        FitParameters.FPT.LabY = CellWriter.GetVariableName(SignFlag, 0, 0, ModelIndex)
         ' The dialog stores a zero-based choice. Adding 1 makes it index InputLabels, so a stored
         ' 5 gives YTransNo 6.
         FitParameters.FPT.YTransNo = ScoreItems(2).ParagraphValues(0) + 1
         FitParameters.FPT.LabTranY = ValueFormatter.ResolveLabel(0, InputLabels(FitParameters.FPT.YTransNo), StringTable.GetString(3922), FitParameters.FPT.LabY)
         ParamRowCount = SpecParser.ReadFirstValue(1, ScoreItems(3).ParagraphValues(0))
-        FitParameters.FPT.LabX = CellWriter.ComputeLimit(SignFlag, 0, 0, ParamRowCount)
+        FitParameters.FPT.LabX = CellWriter.GetVariableName(SignFlag, 0, 0, ParamRowCount)
         FitParameters.FPT.XTransNo = 6
         FitParameters.FPT.LabTranX = FitParameters.FPT.LabX
         ' Term k reads three consecutive items: 3k+4, 3k+5 and 3k+6. For k = 1 that is items 7, 8

@@ -194,7 +194,7 @@ Module ModelUtilities
         ReDim XS(Ok)
         For xx = 1 To Ok
             XS(xx).Var.VarNo = C(xx)
-            XS(xx).VarName = CellWriter.ComputeLimit(0, 0, 0, XS(xx).Var.VarNo)
+            XS(xx).VarName = CellWriter.GetVariableName(0, 0, 0, XS(xx).Var.VarNo)
             XS(xx).VarLabel = CellWriter.GetVarLabel(XS(xx).Var.VarNo)
             XS(xx).C_Type = TypeList(xx)
             ' Entries without a reference are Nothing here, whose length is 0, so they get RefFlag

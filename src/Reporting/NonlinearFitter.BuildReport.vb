@@ -74,7 +74,7 @@ Namespace Reporting
             End If
             ScaleInit = MathHelper.ReadDouble(PlotSpecs(68).ParagraphValues(0))
             TargetVarNo = SpecParser.ReadFirstValue(1, PlotSpecs(1).ParagraphValues(0))
-            SpareText09 = CellWriter.ComputeLimit(VariableLabelCount, 0, 0, TargetVarNo)
+            SpareText09 = CellWriter.GetVariableName(VariableLabelCount, 0, 0, TargetVarNo)
             Dim lateArgs As Object() = New Object() {PlotSpecs(2).ParagraphValues(0)}
             ' The late-bound call may write its argument back. When it does, the new value is
             ' copied into the spec.

@@ -131,7 +131,7 @@ Partial Friend NotInheritable Class NonlinearFitter
         Case 5
             SpecRow = 163
             EditRow = 164
-            .Labels.XVar = CellWriter.ComputeLimit(VariableLabelCount, 0, 0, VariableValues(InnerIndex).VarNo)
+            .Labels.XVar = CellWriter.GetVariableName(VariableLabelCount, 0, 0, VariableValues(InnerIndex).VarNo)
             .Labels.YVar = StringTable.GetString(13674)
             .Labels.X = .Labels.XVar
             .Labels.Y = .Labels.YVar

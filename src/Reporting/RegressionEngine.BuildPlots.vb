@@ -42,7 +42,7 @@ Partial Friend NotInheritable Class RegressionEngine
 		'Xtras
 		MaxIter = SpecParser.ReadFirstValue(1, GridRuleSet(1).Values(0))
 		Stride = GridRuleSet(52).Values(0)
-		PlotParms.LabY = CellWriter.ComputeLimit(Stride, 0, 0, MaxIter)
+		PlotParms.LabY = CellWriter.GetVariableName(Stride, 0, 0, MaxIter)
 		PlotParms.YTransNo = GridRuleSet(2).Values(0) + 1
 		PlotParms.LabTranY = ValueFormatter.ResolveLabel(0, Labels(PlotParms.YTransNo), StringTable.GetString(3922), PlotParms.LabY)
 
@@ -60,7 +60,7 @@ Partial Friend NotInheritable Class RegressionEngine
 				ObsIndices(ObsCount) = ActiveFlags(LoopIndex)
 				ValueTypes(ObsCount).VarNo = ActiveFlags(LoopIndex)
 				PlotParms.Xtransnos(LoopIndex) = GridRuleSet(Val(Mid(StringTable.GetString(924348), LoopIndex * 2 - 1, 2))).Values(0) + 1
-				PlotParms.LabXs(LoopIndex) = CellWriter.ComputeLimit(Stride, 0, 0, ActiveFlags(LoopIndex))
+				PlotParms.LabXs(LoopIndex) = CellWriter.GetVariableName(Stride, 0, 0, ActiveFlags(LoopIndex))
 				PlotParms.LabTranXs(LoopIndex) = ValueFormatter.ResolveLabel(0, Labels(PlotParms.Xtransnos(LoopIndex)), StringTable.GetString(3922), PlotParms.LabXs(LoopIndex))
 			End If
 		Next LoopIndex

@@ -208,8 +208,8 @@ Partial Friend NotInheritable Class RegressionReport3
 		ProgressReporter.DoEvents()
 		ReDim _valueCells(_variableCount)
 		For _rowCursor = 1 To _variableCount
-			_columnHeaders(_rowCursor) = Trim(CellWriter.ComputeLimit(0, 0, 0, _permutation(_rowCursor)))
-			_fieldNames(_rowCursor) = Trim(CellWriter.ComputeLimit(_groupCount, 0, 0, _permutation(_rowCursor)))
+			_columnHeaders(_rowCursor) = Trim(CellWriter.GetVariableName(0, 0, 0, _permutation(_rowCursor)))
+			_fieldNames(_rowCursor) = Trim(CellWriter.GetVariableName(_groupCount, 0, 0, _permutation(_rowCursor)))
 			_valueCells(_rowCursor).VarNo = _permutation(_rowCursor)
 			_variableNames(_permutation(_rowCursor)) = _fieldNames(_rowCursor)
 		Next

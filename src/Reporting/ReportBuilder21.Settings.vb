@@ -120,14 +120,14 @@ Partial Friend NotInheritable Class ReportBuilder21
             Case 0
                 RecordIndex = SpecParser.ReadFirstValue(0, _sectionItems(1).ParagraphValues(0))
                 _leftComponent.VarNo = RecordIndex
-                _leftComponent.Label = CellWriter.ComputeLimit(_componentCount, 0, 0, RecordIndex)
+                _leftComponent.Label = CellWriter.GetVariableName(_componentCount, 0, 0, RecordIndex)
                 ObservationBuilder.AddVariableDescriptor(_originY, RecordIndex, _originX, _historyDepth, (2), _valueItems)
                 ' Keeps the descriptor position of this variable for later lookups.
                 _leftIndex = _originY
             Case 1
                 RecordIndex = SpecParser.ReadFirstValue(0, _sectionItems(127).ParagraphValues(0))
                 _headComponent.VarNo = RecordIndex
-                _headComponent.Label = CellWriter.ComputeLimit(_componentCount, 0, 0, RecordIndex)
+                _headComponent.Label = CellWriter.GetVariableName(_componentCount, 0, 0, RecordIndex)
                 _gridOriginRow = _sectionItems(126).ParagraphValues(0)
                 ' A zero here means the groups come from the text in item 129 rather than from the
                 ' variable in item 128.
@@ -140,7 +140,7 @@ Partial Friend NotInheritable Class ReportBuilder21
                 Else
                     RecordIndex = SpecParser.ReadFirstValue(0, _sectionItems(128).ParagraphValues(0))
                     _bottomComponent.VarNo = RecordIndex
-                    _bottomComponent.Label = CellWriter.ComputeLimit(_componentCount, 0, 0, RecordIndex)
+                    _bottomComponent.Label = CellWriter.GetVariableName(_componentCount, 0, 0, RecordIndex)
                     _cellStyle = CellWriter.CountObservations(RecordIndex, _panelIndex)
                 End If
             Case Else
@@ -152,11 +152,11 @@ Partial Friend NotInheritable Class ReportBuilder21
         End Select
         RecordIndex = SpecParser.ReadFirstValue(0, _sectionItems(23).ParagraphValues(0))
         SummaryRecord.ValueIndex = RecordIndex
-        SummaryRecord.Label = CellWriter.ComputeLimit(_componentCount, 0, 0, RecordIndex)
+        SummaryRecord.Label = CellWriter.GetVariableName(_componentCount, 0, 0, RecordIndex)
         ObservationBuilder.AddVariableDescriptor(_originY, RecordIndex, _originX, _historyDepth, (2), _valueItems)
         RecordIndex = SpecParser.ReadFirstValue(0, _sectionItems(82).ParagraphValues(0))
         CurrentRecord.ValueIndex = RecordIndex
-        CurrentRecord.Label = CellWriter.ComputeLimit(_componentCount, 0, 0, RecordIndex)
+        CurrentRecord.Label = CellWriter.GetVariableName(_componentCount, 0, 0, RecordIndex)
         ObservationBuilder.AddVariableDescriptor(_originY, RecordIndex, _originX, _historyDepth, (2), _valueItems)
         ' Footer settings are read only when spacing is enabled and a current variable is set.
         If ((_elementSpacing <> 0) AndAlso (CurrentRecord.ValueIndex > 0)) Then
@@ -190,7 +190,7 @@ Partial Friend NotInheritable Class ReportBuilder21
                 _tableRows = _tableRows + (1)
                 _backComponents(_tableRows).VarNo = RecordIndex
                 _originY = _originY + 1
-                _backComponents(_tableRows).Label = CellWriter.ComputeLimit(_componentCount, 0, 0, RecordIndex)
+                _backComponents(_tableRows).Label = CellWriter.GetVariableName(_componentCount, 0, 0, RecordIndex)
                 _backComponents(_tableRows).Spec = Trim$(_sectionItems(ColumnIndex + ColumnIndex + (1)).ParagraphValues(0))
                 ObservationBuilder.ParseCriteria(_backComponents(_tableRows).Spec, _backComponents(_tableRows).CriteriaCount, _backComponents(_tableRows).CriteriaLabels, _backComponents(_tableRows).CriteriaValues, _outputFormat)
                 If Len(_outputFormat) > 0 Then Exit Sub
@@ -198,7 +198,7 @@ Partial Friend NotInheritable Class ReportBuilder21
         Next ColumnIndex
         RecordIndex = SpecParser.ReadFirstValue(0, _sectionItems(20).ParagraphValues(0))
         _tertiaryComponent.VarNo = RecordIndex
-        _tertiaryComponent.Label = CellWriter.ComputeLimit(_componentCount, 0, 0, RecordIndex)
+        _tertiaryComponent.Label = CellWriter.GetVariableName(_componentCount, 0, 0, RecordIndex)
         ObservationBuilder.AddVariableDescriptor(_originY, RecordIndex, _originX, _historyDepth, (2), _valueItems)
         ' This marks the descriptor at the current _originY as a date. It depends on _originY not
         ' moving between the call above and this line.
@@ -272,7 +272,7 @@ Partial Friend NotInheritable Class ReportBuilder21
                 ' chosen variables and slot 0 is never used.
                 DateXSimIndex = DateXSimIndex + (1)
                 Records(DateXSimIndex).VarNo = RecordIndex
-                Records(DateXSimIndex).Label = CellWriter.ComputeLimit(_componentCount, 0, 0, RecordIndex)
+                Records(DateXSimIndex).Label = CellWriter.GetVariableName(_componentCount, 0, 0, RecordIndex)
                 FooterLine = Trim$(_sectionItems((24) + ColumnIndex + ColumnIndex).ParagraphValues(0))
                 If IsNumeric(FooterLine) Then
                     ' Negative weights count by size and non-numeric text counts as 0. For
@@ -292,7 +292,7 @@ Partial Friend NotInheritable Class ReportBuilder21
                 ObservationBuilder.AddVariableDescriptor(_originY, RecordIndex, _originX, _historyDepth, (2), _valueItems)
                 DateXSimIndex = DateXSimIndex + (1)
                 Records(DateXSimIndex).VarNo = RecordIndex
-                Records(DateXSimIndex).Label = CellWriter.ComputeLimit(_componentCount, 0, 0, RecordIndex)
+                Records(DateXSimIndex).Label = CellWriter.GetVariableName(_componentCount, 0, 0, RecordIndex)
                 FooterLine = Trim$(_sectionItems(318).ParagraphValues(0))
                 If IsNumeric(FooterLine) Then
                     Records(DateXSimIndex).Weight = Math.Abs(CDbl(FooterLine))
@@ -317,13 +317,13 @@ Partial Friend NotInheritable Class ReportBuilder21
             Case 1
                 RecordIndex = SpecParser.ReadFirstValue(0, _sectionItems(305).ParagraphValues(0))
                 _rightComponent.VarNo = RecordIndex
-                _rightComponent.Label = CellWriter.ComputeLimit(_componentCount, 0, 0, RecordIndex)
+                _rightComponent.Label = CellWriter.GetVariableName(_componentCount, 0, 0, RecordIndex)
                 ObservationBuilder.AddVariableDescriptor(_originY, RecordIndex, _originX, _historyDepth, (2), _valueItems)
                 _rightIndex = _originY
             Case 2
                 RecordIndex = SpecParser.ReadFirstValue(0, _sectionItems(306).ParagraphValues(0))
                 _tailComponent.VarNo = RecordIndex
-                _tailComponent.Label = CellWriter.ComputeLimit(_componentCount, 0, 0, RecordIndex)
+                _tailComponent.Label = CellWriter.GetVariableName(_componentCount, 0, 0, RecordIndex)
                 _elementTypeCode = _sectionItems(307).ParagraphValues(0)
                 If (_elementTypeCode = 0) Then
                     _fileComment = Trim$(_sectionItems(308).ParagraphValues(0))
@@ -336,7 +336,7 @@ Partial Friend NotInheritable Class ReportBuilder21
                 Else
                     RecordIndex = SpecParser.ReadFirstValue(0, _sectionItems(309).ParagraphValues(0))
                     _primaryComponent.VarNo = RecordIndex
-                    _primaryComponent.Label = CellWriter.ComputeLimit(_componentCount, 0, 0, RecordIndex)
+                    _primaryComponent.Label = CellWriter.GetVariableName(_componentCount, 0, 0, RecordIndex)
                     _spanIndex = CellWriter.CountObservations(RecordIndex, _panelIndex)
                     ' One label slot is kept for each counted observation of the variable.
                     ReDim _rowLabels(_spanIndex)
@@ -365,7 +365,7 @@ Partial Friend NotInheritable Class ReportBuilder21
                     ObservationBuilder.AddVariableDescriptor(_originY, RecordIndex, _originX, _historyDepth, (2), _valueItems)
                     ColumnBase = ColumnBase + (1)
                     _adjustmentRules(ColumnBase).VarNo = RecordIndex
-                    _adjustmentRules(ColumnBase).Label = CellWriter.ComputeLimit(_componentCount, 0, 0, RecordIndex)
+                    _adjustmentRules(ColumnBase).Label = CellWriter.GetVariableName(_componentCount, 0, 0, RecordIndex)
                     If IsNumeric(FooterLine) Then
                         _adjustmentRules(ColumnBase).Value = CDbl(FooterLine)
                         _adjustmentRules(ColumnBase).IsList = (0)
@@ -378,7 +378,7 @@ Partial Friend NotInheritable Class ReportBuilder21
                     ObservationBuilder.AddVariableDescriptor(_originY, RecordIndex, _originX, _historyDepth, (2), _valueItems)
                     ColumnBase = ColumnBase + (1)
                     _adjustmentRules(ColumnBase).VarNo = RecordIndex
-                    _adjustmentRules(ColumnBase).Label = CellWriter.ComputeLimit(_componentCount, 0, 0, RecordIndex)
+                    _adjustmentRules(ColumnBase).Label = CellWriter.GetVariableName(_componentCount, 0, 0, RecordIndex)
                     _adjustmentRules(ColumnBase).IsList = (1)
                     If IsNumeric(FooterLine) Then
                         _adjustmentRules(ColumnBase).Value = CDbl(FooterLine)
@@ -402,7 +402,7 @@ Partial Friend NotInheritable Class ReportBuilder21
                 RecordIndex = _indexBuffer(ColumnIndex)
                 ObservationBuilder.AddVariableDescriptor(_originY, RecordIndex, _originX, _historyDepth, (2), _valueItems)
                 _frontComponents(ColumnIndex).ValueIndex = RecordIndex
-                _frontComponents(ColumnIndex).Label = CellWriter.ComputeLimit(_componentCount, 0, 0, RecordIndex)
+                _frontComponents(ColumnIndex).Label = CellWriter.GetVariableName(_componentCount, 0, 0, RecordIndex)
             Next ColumnIndex
         End If
         ' These four are plain values read from the options; no descriptors are added for them.

@@ -4,7 +4,7 @@ Namespace Reporting
         Private Sub AnalyzeVariable(ByVal varIndex As Integer)
             _dataValue.VarNo = _sectionStarts(varIndex)
             _statistics.RowCount = CellWriter.CountObservations(_dataValue.VarNo, _rowCount)
-            _statistics.VariableLabel = CellWriter.ComputeLimit(_startColumn, 0.0, 0, _dataValue.VarNo)
+            _statistics.VariableLabel = CellWriter.GetVariableName(_startColumn, 0.0, 0, _dataValue.VarNo)
             If _lineSpacing > 1 Then
                 _reportName = StringTable.GetString(49370) + _statistics.VariableLabel + StringTable.GetString(36888)
             End If

@@ -26,7 +26,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         ' directly by any of them.
         ReDim ColumnNames(Iterations)
         For SelectedIndex = 1 To Iterations
-            ColumnNames(SelectedIndex) = Trim(CellWriter.ComputeLimit(0, 0, 0, ValueEntries(SelectedIndex).VarNo))
+            ColumnNames(SelectedIndex) = Trim(CellWriter.GetVariableName(0, 0, 0, ValueEntries(SelectedIndex).VarNo))
             If ColumnIndex < ValueEntries(SelectedIndex).VarNo Then
                 ColumnIndex = ValueEntries(SelectedIndex).VarNo
             End If

@@ -266,7 +266,7 @@ Module SpecParser
 		ReDim Factor(NumVars)
 		For I = 1 To NumVars
 			Factor(I).Var.VarNo = VarNoO(I)
-			Factor(I).VarName = CellWriter.ComputeLimit(0, 0, 0, Factor(I).Var.VarNo)
+			Factor(I).VarName = CellWriter.GetVariableName(0, 0, 0, Factor(I).Var.VarNo)
 			Factor(I).VarLabel = CellWriter.LabelFromVarNo(Factor(I).Var.VarNo)
 			Factor(I).C_Type = VType(I)
 			' Slots that were never assigned hold Nothing, whose Len is 0, so they get RefFlag 0.

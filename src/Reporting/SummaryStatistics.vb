@@ -700,7 +700,7 @@ Module SummaryStatistics
             For k As Integer = 1 To bp.NumBreakVars
                 Dim separator As String = If(k > 1, ", ", "")
                 values(g) &= separator & CStr(levels(k, g))
-                labels(g) &= separator & CellWriter.ComputeLimit(bp.VariableNames, 0, 0, breaks(k).Var.VarNo) & " = " & CStr(levels(k, g))
+                labels(g) &= separator & CellWriter.GetVariableName(bp.VariableNames, 0, 0, breaks(k).Var.VarNo) & " = " & CStr(levels(k, g))
             Next
         Next
     End Sub
@@ -714,7 +714,7 @@ Module SummaryStatistics
         ReDim labels(Math.Max(bp.NumBreakVars, 1), Math.Max(bp.NumBreaks, 1))
         For g As Integer = 1 To bp.NumBreaks
             For k As Integer = 1 To bp.NumBreakVars
-                labels(k, g) = CellWriter.ComputeLimit(bp.VariableNames, 0, 0, breaks(k).Var.VarNo) & " = " & CStr(levels(k, g))
+                labels(k, g) = CellWriter.GetVariableName(bp.VariableNames, 0, 0, breaks(k).Var.VarNo) & " = " & CStr(levels(k, g))
             Next
         Next
     End Sub

@@ -18,7 +18,7 @@ Public Class PlotJobTests
 
     ''' <summary>The name the program gives the variable of column k (other tests name some columns).</summary>
     Friend Shared Function Name(ByVal k As Integer) As String
-        Return CellWriter.ComputeLimit(0, 0, 0, k)
+        Return CellWriter.GetVariableName(0, 0, 0, k)
     End Function
 
     ' Group a: 1 to 9 and 30 (quartiles 2.75 and 8.25, inner fence 16.5, so the upper whisker ends
