@@ -206,7 +206,7 @@ Partial Public NotInheritable Class ReferenceIntervals
                     _rowValues(1) = .NN
                 End With
                 For k As Integer = 0 To 2
-                    If printOption = 1 Then limits(k) = CellWriter.TransformValue(_factors2(_rowIndex).Var.powertrans, _factors2(_rowIndex).Var.addconstant, limits(k))
+                    If printOption = 1 Then limits(k) = CellWriter.InverseTransform(_factors2(_rowIndex).Var.powertrans, _factors2(_rowIndex).Var.addconstant, limits(k))
                     _rowValues(k + 2) = ValueFormatter.FormatValue(limits(k), _numberFormat)
                 Next k
                 If Len(_rowValues(0)) > _maxWidth Then

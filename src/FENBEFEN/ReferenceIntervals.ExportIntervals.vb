@@ -62,12 +62,12 @@ Partial Public NotInheritable Class ReferenceIntervals
                         Dim j2 As Integer = _factors2(_rowIndex).Var.powertrans
                         Dim addconstant As Double = _factors2(_rowIndex).Var.addconstant
 
-                        _rowValues(2) = ValueFormatter.FormatValue(CellWriter.TransformValue(j2, addconstant, .Esumx), _numberFormat)
-                        _rowValues(3) = ValueFormatter.FormatValue(CellWriter.TransformValue(j2, addconstant, .Esumxsquared), _numberFormat)
-                        _rowValues(4) = ValueFormatter.FormatValue(CellWriter.TransformValue(j2, addconstant, .Sumxbxc), _numberFormat)
-                        _rowValues(5) = ValueFormatter.FormatValue(CellWriter.TransformValue(j2, addconstant, .Termfactor), _numberFormat)
-                        _rowValues(6) = ValueFormatter.FormatValue(CellWriter.TransformValue(j2, addconstant, .L), _numberFormat)
-                        _rowValues(7) = ValueFormatter.FormatValue(CellWriter.TransformValue(j2, addconstant, .U), _numberFormat)
+                        _rowValues(2) = ValueFormatter.FormatValue(CellWriter.InverseTransform(j2, addconstant, .Esumx), _numberFormat)
+                        _rowValues(3) = ValueFormatter.FormatValue(CellWriter.InverseTransform(j2, addconstant, .Esumxsquared), _numberFormat)
+                        _rowValues(4) = ValueFormatter.FormatValue(CellWriter.InverseTransform(j2, addconstant, .Sumxbxc), _numberFormat)
+                        _rowValues(5) = ValueFormatter.FormatValue(CellWriter.InverseTransform(j2, addconstant, .Termfactor), _numberFormat)
+                        _rowValues(6) = ValueFormatter.FormatValue(CellWriter.InverseTransform(j2, addconstant, .L), _numberFormat)
+                        _rowValues(7) = ValueFormatter.FormatValue(CellWriter.InverseTransform(j2, addconstant, .U), _numberFormat)
 
                     End If
                 End With

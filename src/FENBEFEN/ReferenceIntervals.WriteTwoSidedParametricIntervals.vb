@@ -90,17 +90,17 @@ Partial Public NotInheritable Class ReferenceIntervals
 
                addConstant = _factors2(_rowIndex).Var.addconstant
 
-               _rowValues(2) = ValueFormatter.FormatValue(CellWriter.TransformValue(powerTransform, addConstant, _cells(_rowIndex, groupIndex).LowerLimit), _numberFormat)
+               _rowValues(2) = ValueFormatter.FormatValue(CellWriter.InverseTransform(powerTransform, addConstant, _cells(_rowIndex, groupIndex).LowerLimit), _numberFormat)
 
-               _rowValues(3) = ValueFormatter.FormatValue(CellWriter.TransformValue(powerTransform, addConstant, _cells(_rowIndex, groupIndex).UpperLimit), _numberFormat)
+               _rowValues(3) = ValueFormatter.FormatValue(CellWriter.InverseTransform(powerTransform, addConstant, _cells(_rowIndex, groupIndex).UpperLimit), _numberFormat)
 
-               _rowValues(4) = ValueFormatter.FormatValue(CellWriter.TransformValue(powerTransform, addConstant, _cells(_rowIndex, groupIndex).LowerLimitLcl), _numberFormat)
+               _rowValues(4) = ValueFormatter.FormatValue(CellWriter.InverseTransform(powerTransform, addConstant, _cells(_rowIndex, groupIndex).LowerLimitLcl), _numberFormat)
 
-               _rowValues(5) = ValueFormatter.FormatValue(CellWriter.TransformValue(powerTransform, addConstant, _cells(_rowIndex, groupIndex).LowerLimitUcl), _numberFormat)
+               _rowValues(5) = ValueFormatter.FormatValue(CellWriter.InverseTransform(powerTransform, addConstant, _cells(_rowIndex, groupIndex).LowerLimitUcl), _numberFormat)
 
-               _rowValues(6) = ValueFormatter.FormatValue(CellWriter.TransformValue(powerTransform, addConstant, _cells(_rowIndex, groupIndex).UpperLimitLcl), _numberFormat)
+               _rowValues(6) = ValueFormatter.FormatValue(CellWriter.InverseTransform(powerTransform, addConstant, _cells(_rowIndex, groupIndex).UpperLimitLcl), _numberFormat)
 
-               _rowValues(7) = ValueFormatter.FormatValue(CellWriter.TransformValue(powerTransform, addConstant, _cells(_rowIndex, groupIndex).UpperLimitUcl), _numberFormat)
+               _rowValues(7) = ValueFormatter.FormatValue(CellWriter.InverseTransform(powerTransform, addConstant, _cells(_rowIndex, groupIndex).UpperLimitUcl), _numberFormat)
 
             End If
 

@@ -225,7 +225,7 @@ Partial Module CellWriter
     End Function
 
     ''' <summary>Takes a value on the transformed scale back to the scale of the data.</summary>
-    Function TransformValue(ByVal power As Integer, ByVal addConstant As Double, ByVal y As Double) As Double
+    Function InverseTransform(ByVal power As Integer, ByVal addConstant As Double, ByVal y As Double) As Double
         If y = MissingValue Then Return MissingValue
         Select Case power
             Case 1 : Return Math.Exp(y) - addConstant
@@ -236,16 +236,12 @@ Partial Module CellWriter
         End Select
     End Function
 
-    Function InverseTransform(ByVal power As Integer, ByVal addConstant As Double, ByVal y As Double) As Double
-        Return TransformValue(power, addConstant, y)
-    End Function
-
     Function Untransform(ByVal power As Integer, ByVal addConstant As Double, ByVal y As Double) As Double
-        Return TransformValue(power, addConstant, y)
+        Return InverseTransform(power, addConstant, y)
     End Function
 
     Function ReverseTransform(ByVal power As Integer, ByVal addConstant As Double, ByVal y As Double) As Double
-        Return TransformValue(power, addConstant, y)
+        Return InverseTransform(power, addConstant, y)
     End Function
 
     ''' <summary>The transformation written around name, such as ln(x + 5) or (x)^2.</summary>
