@@ -134,7 +134,7 @@ Partial Friend NotInheritable Class AnalysisState
                             _labels(x1) = StringTable.GetString(949498)
                         End If
                     Case Else
-                        _labels(x1) = IndexHelper.FormatIndex(OutputWidth - 1, 20, True)
+                        _labels(x1) = IndexHelper.GetDecimalFormat(OutputWidth - 1, 20, True)
                 End Select
             End If
         Next

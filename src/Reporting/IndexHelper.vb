@@ -11,22 +11,18 @@ Partial Module IndexHelper
     ''' The format for a number with the given count of decimals (the option lists offer the count
     ''' plus one). width is the widest the callers allow and fixed keeps trailing zeros.
     ''' </summary>
-    Function FormatIndex(ByVal decimals As Integer, ByVal width As Integer, ByVal fixedDecimals As Boolean) As String
+    Function GetDecimalFormat(ByVal decimals As Integer, ByVal width As Integer, ByVal fixedDecimals As Boolean) As String
         decimals = Math.Max(0, Math.Min(decimals, width - 2))
         If decimals = 0 Then Return "0"
         Return "0." & New String(If(fixedDecimals, "0"c, "#"c), decimals)
     End Function
 
     Function MakeFormatString(ByVal decimals As Integer, ByVal width As Integer, ByVal fixedDecimals As Boolean) As String
-        Return FormatIndex(decimals, width, fixedDecimals)
+        Return GetDecimalFormat(decimals, width, fixedDecimals)
     End Function
 
     Function GetFormatString(ByVal decimals As Integer, ByVal width As Integer, ByVal fixedDecimals As Boolean) As String
-        Return FormatIndex(decimals, width, fixedDecimals)
-    End Function
-
-    Function GetDecimalFormat(ByVal decimals As Integer, ByVal width As Integer, ByVal fixedDecimals As Boolean) As String
-        Return FormatIndex(decimals, width, fixedDecimals)
+        Return GetDecimalFormat(decimals, width, fixedDecimals)
     End Function
 
 #End Region

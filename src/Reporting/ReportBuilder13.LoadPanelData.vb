@@ -90,7 +90,7 @@ Partial Friend NotInheritable Class ReportBuilder13
                         FormatStrings(ColumnIndex) = StringTable.GetString(949498)
                     End If
                 Case Else
-                    FormatStrings(ColumnIndex) = IndexHelper.FormatIndex(PlotWidth - 1, 20, True)
+                    FormatStrings(ColumnIndex) = IndexHelper.GetDecimalFormat(PlotWidth - 1, 20, True)
             End Select
         Next ColumnIndex
 

@@ -160,10 +160,10 @@ Partial Friend NotInheritable Class ReportBuilder19
                        _formatStrings(_rowIndex2) = StringTable.GetString(949498)
                     End If
                  Case Else
-                    ' A nonzero cell value selects index value - 1, so 3 gives FormatIndex(2, 20,
+                    ' A nonzero cell value selects index value - 1, so 3 gives GetDecimalFormat(2, 20,
                     ' True).
                     _formatStrings(_rowIndex2) = _
-                       IndexHelper.FormatIndex(_columnCount - 1, 20, True)
+                       IndexHelper.GetDecimalFormat(_columnCount - 1, 20, True)
               End Select
            End If
         Next
