@@ -489,8 +489,8 @@ Partial Module BoxPlotRendering
 #Region " Axis Scaling"
 
                 With bp
-                    Call PlotWriter2.FormatYAxis(.Axis(.Meta.LoNum))
-                    Call PlotWriter2.FormatYAxis(.Axis(.Meta.HiNum))
+                    Call PlotWriter2.ComputeAxisFormat(.Axis(.Meta.LoNum))
+                    Call PlotWriter2.ComputeAxisFormat(.Axis(.Meta.HiNum))
                 End With
 
                 Call SetupAxisScale(bp.NumFactors, bp.Axis(bp.Meta.HiGrp), BoxParm.SPL, g, False)

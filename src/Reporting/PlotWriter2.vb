@@ -525,10 +525,6 @@ Module PlotWriter2
         Return values
     End Function
 
-    Sub FormatYAxis(ByRef axis As ScatterPlots.AxisParmsType)
-        ComputeAxisFormat(axis)
-    End Sub
-
     Sub FormatAxis(ByRef axis As ScatterPlots.AxisParmsType)
         ComputeAxisFormat(axis)
     End Sub
