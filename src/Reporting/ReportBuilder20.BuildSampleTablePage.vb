@@ -38,8 +38,8 @@ Partial Friend NotInheritable Class ReportBuilder20
                 ReportPrinter.ApplyFormatting(_reportSection, 1, 1)
                 ReportPrinter.WriteSection(StringTable.GetString(894780), StringTable.GetString(718396), 0, _reportSection)
 
-                ' The last two heading cells share this label built around the variable name.
-                f = StringTable.GetString(892824) + _variableName + StringTable.GetString(36888)
+                ' The last two heading cells share this label built around the alpha level.
+                f = StringTable.GetString(892824) + _alphaText + StringTable.GetString(36888)
                 ReportPrinter.WriteRow(StringTable.GetString(553478), 0, StringTable.GetString(119935), 0, StringTable.GetString(894855), 0, StringTable.GetString(556896), 0, _
                         StringTable.GetString(894855), 0, StringTable.GetString(553478), 0, StringTable.GetString(800326), 0, StringTable.GetString(553478), 0, _reportSection)
                 ReportPrinter.WriteRow(StringTable.GetString(553478), 0, StringTable.GetString(119935), 0, StringTable.GetString(894855), 0, StringTable.GetString(556896), 0, _

@@ -36,7 +36,7 @@ Partial Friend NotInheritable Class ReportBuilder20
         ReportPrinter.ApplyFormatting(_reportSection, 1, 1)
         ReportPrinter.WriteCells(StringTable.GetString(800140), 0, _reportSection)
         ReportPrinter.WriteRow(StringTable.GetString(556896), 0, StringTable.GetString(119935), 0, StringTable.GetString(893779), 0, StringTable.GetString(892861), 0, StringTable.GetString(893802), 0, _reportSection)
-        ReportPrinter.WriteRow(StringTable.GetString(800081), 0, StringTable.GetString(797856), 0, StringTable.GetString(893823), 0, StringTable.GetString(799963), 0, StringTable.GetString(892824) & _variableName & StringTable.GetString(36888), 0, _reportSection)
+        ReportPrinter.WriteRow(StringTable.GetString(800081), 0, StringTable.GetString(797856), 0, StringTable.GetString(893823), 0, StringTable.GetString(799963), 0, StringTable.GetString(892824) & _alphaText & StringTable.GetString(36888), 0, _reportSection)
 
         ReportPrinter.ApplyFormatting(_reportSection, 0, 0)
 

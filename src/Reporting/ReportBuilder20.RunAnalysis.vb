@@ -261,7 +261,7 @@ L2900:
 
         _probThreshold = MathHelper.ReadDouble(_chartStyles(8).Values(0))
         _statsResult.Threshold = _correlationMatrices.ProbThreshold
-        _variableName = Format(_probThreshold, _numberFormats.AlphaTitle)
+        _alphaText = Format(_probThreshold, _numberFormats.AlphaTitle)
 
         _tolerance = MathHelper.ReadDouble(_chartStyles(121).Values(0))
         _titleSuffix = Format(_tolerance, _numberFormats.AlphaTitle)

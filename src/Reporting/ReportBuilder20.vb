@@ -5,7 +5,7 @@ Partial Friend NotInheritable Class ReportBuilder20
     ''' Nothing for strings and objects) until it is assigned.
     ''' </summary>
     Dim _probThreshold As Double
-    Dim _variableName As String
+    Dim _alphaText As String
     Dim _data As Factors.AnalysisModel
     Dim _tolerance As Double
 
