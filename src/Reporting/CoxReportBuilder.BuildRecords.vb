@@ -18,7 +18,7 @@ Namespace Reporting
             Next
             ReDim _analysis.Mdl.Cat(_analysis.NumCatVars)
             ' Sized for every row up front and trimmed to N1 once the kept rows are known.
-            ReDim _records(_decimalDigits)
+            ReDim _records(_dataRowCount)
             _analysis.N1 = 0
             _analysis.RowTotals.Total = 0
             _analysis.RowsExcluded = 0
@@ -39,7 +39,7 @@ Namespace Reporting
             _analysis.MaxValue2 = -1.7E+308
             _analysis.MinValue1 = 1.7E+308
             _analysis.MinValue2 = 1.7E+308
-            For _rowIndex2 = 1 To _decimalDigits
+            For _rowIndex2 = 1 To _dataRowCount
                 ' Every 20th row yields to the UI and appends a progress note.
                 If _rowIndex2 Mod 20 = 0 Then
                     ProgressReporter.DoEvents()

@@ -309,16 +309,16 @@ Namespace Reporting
                 Exit Sub
             End If
 
-            _riskSetSize = CellWriter.GetCount()
-            _decimalDigits = 0
-            ' _decimalDigits ends as the highest observation count over all used variables. If
+            _sheetRowCount = CellWriter.GetCount()
+            _dataRowCount = 0
+            ' _dataRowCount ends as the highest observation count over all used variables. If
             ' that is below 2, the run stops with a message.
             For _currentIndex = 1 To _analysis.LastVarUsed
-                _rowCount = CellWriter.CountObservations(_analysis.Report.Vars(_currentIndex).Var.VarNo, _riskSetSize)
-                If _rowCount > _decimalDigits Then _decimalDigits = _rowCount
+                _rowCount = CellWriter.CountObservations(_analysis.Report.Vars(_currentIndex).Var.VarNo, _sheetRowCount)
+                If _rowCount > _dataRowCount Then _dataRowCount = _rowCount
             Next
 
-            If _decimalDigits < 2 Then
+            If _dataRowCount < 2 Then
                 _analysis.FormError = StringTable.GetString(940610)
                 GoTo VarError
             End If

@@ -82,7 +82,7 @@ Namespace Reporting
 		Private _degreesOfFreedom As Integer
 		Private _stratumCount As Integer
 		Private _tiesCount As Integer
-		Private _riskSetSize As Integer
+		Private _sheetRowCount As Integer
 		Private _outputFileName As String
 		Private _exportFormat As Integer
 		Private _model As Cox.CoxModelType
@@ -94,7 +94,7 @@ Namespace Reporting
 		Private _minimumCount As Integer
 		Private _maximumCount As Integer
 		Private _resultCount As Integer
-		Private _decimalDigits As Integer
+		Private _dataRowCount As Integer
 		Private _columnIndex2 As Integer
 		Private _chartSeries() As ReportTypes.CellRecord
 		Private _records() As Cox.CoxRegDataType
