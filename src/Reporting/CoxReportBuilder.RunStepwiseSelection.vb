@@ -57,96 +57,96 @@ Namespace Reporting
                 ReDim _analysis.TermIn(_analysis.DataSet.NumTerms)
                 ' The cap keeps the step loop and _poissonSummaries within the number of terms.
                 If _analysis.MaxTerms > _analysis.DataSet.NumTerms Then _analysis.MaxTerms = _analysis.DataSet.NumTerms
-                _tiesCount = 100
-                _plotHeight = 0
-                ReDim _poissonDetails(_tiesCount)
+                _logCapacity = 100
+                _logRowCount = 0
+                ReDim _poissonDetails(_logCapacity)
                 ReDim _poissonSummaries(_analysis.MaxTerms + 1)
                 _secondaryCoxModel = CType(_model.Clone, Cox.CoxModelType)
                 ' The value is near -Double.MaxValue, so the first fit always beats it.
                 _logLikelihood = -1.7E+308
-                For _randomSeed = 1 To _analysis.MaxTerms
-                    _columnCount = 0
-                    ' The Xs of terms already in fill the first _seriesCount slots, and each
+                For _stepIndex = 1 To _analysis.MaxTerms
+                    _bestTerm = 0
+                    ' The Xs of terms already in fill the first _includedXCount slots, and each
                     ' candidate's Xs are appended after them.
-                    LogLinearModelHelpers.CollectDfVariables(_analysis.DataSet, _secondaryCoxModel.XDNum, _analysis.TermIn, _seriesCount)
-                    _pointCount = 0
+                    LogLinearModelHelpers.CollectDfVariables(_analysis.DataSet, _secondaryCoxModel.XDNum, _analysis.TermIn, _includedXCount)
+                    _candidateDfCount = 0
                     For _termIndex = 1 To _analysis.DataSet.NumTerms
                         If LogLinearModelHelpers.IsTermReadyToAdd(_termIndex, _analysis.ModelHierarchy, _analysis.DataSet, _analysis.TermIn) = 1 Then
-                            _catIndex = _seriesCount
+                            _catIndex = _includedXCount
                             ' This clears the previous candidate's slots, so a candidate with
                             ' fewer df leaves no stale Xs.
-                            If _pointCount > 0 Then
-                                For _strataIndex = 1 To _pointCount
+                            If _candidateDfCount > 0 Then
+                                For _dfIndex = 1 To _candidateDfCount
                                     _catIndex += 1 : _secondaryCoxModel.XDNum(_catIndex) = 0
                                 Next
                             End If
-                            _catIndex = _seriesCount : _pointCount = _analysis.DataSet.Terms(_termIndex).NumDF
-                            For _strataIndex = 1 To _pointCount : _catIndex += 1 : _secondaryCoxModel.XDNum(_catIndex) = _analysis.DataSet.Terms(_termIndex).df(_strataIndex) : Next
+                            _catIndex = _includedXCount : _candidateDfCount = _analysis.DataSet.Terms(_termIndex).NumDF
+                            For _dfIndex = 1 To _candidateDfCount : _catIndex += 1 : _secondaryCoxModel.XDNum(_catIndex) = _analysis.DataSet.Terms(_termIndex).df(_dfIndex) : Next
                             _secondaryCoxModel.NumActiveXs = _catIndex
                             CoxRegressionMethods.FitModel(_analysis, _secondaryCoxModel, _records, _panel)
                             _analysis.LogLike0 = _secondaryCoxModel.LogLike0
                             ' Only the first fit logs the null-model row, as action 0.
-                            If _plotHeight = 0 Then
-                                _plotHeight = 1
-                                _poissonDetails(_plotHeight).Action = 0 : _poissonDetails(_plotHeight).Varin = 0 : _poissonDetails(_plotHeight).LogLike = _secondaryCoxModel.LogLike0 : _poissonDetails(_plotHeight).MX = 0 : _poissonDetails(_plotHeight).NumTerms = 0
+                            If _logRowCount = 0 Then
+                                _logRowCount = 1
+                                _poissonDetails(_logRowCount).Action = 0 : _poissonDetails(_logRowCount).Varin = 0 : _poissonDetails(_logRowCount).LogLike = _secondaryCoxModel.LogLike0 : _poissonDetails(_logRowCount).MX = 0 : _poissonDetails(_logRowCount).NumTerms = 0
                                 _poissonSummaries(1).LogLike = _secondaryCoxModel.LogLike0 : _poissonSummaries(1).NumTerms = 0 : _poissonSummaries(1).NumXs = 0
                             End If
                             ' _logLikelihood is not reset per step, so a term is added only if it
                             ' beats every earlier model.
                             If _logLikelihood < _secondaryCoxModel.LogLike Then
-                                _logLikelihood = _secondaryCoxModel.LogLike : _columnCount = _termIndex
-                                _poissonSummaries(_randomSeed).LogLike = _secondaryCoxModel.LogLike : _poissonSummaries(_randomSeed).NumTerms = _randomSeed : _poissonSummaries(_randomSeed).NumXs = _secondaryCoxModel.NumActiveXs : _referenceCoxModel = CType(_secondaryCoxModel.Clone, Cox.CoxModelType)
+                                _logLikelihood = _secondaryCoxModel.LogLike : _bestTerm = _termIndex
+                                _poissonSummaries(_stepIndex).LogLike = _secondaryCoxModel.LogLike : _poissonSummaries(_stepIndex).NumTerms = _stepIndex : _poissonSummaries(_stepIndex).NumXs = _secondaryCoxModel.NumActiveXs : _referenceCoxModel = CType(_secondaryCoxModel.Clone, Cox.CoxModelType)
                             End If
                         End If
                     Next
                     ' If no candidate improved the fit, the best model is restored and selection
                     ' stops early.
-                    If _columnCount = 0 Then
+                    If _bestTerm = 0 Then
                         _secondaryCoxModel = CType(_referenceCoxModel.Clone, Cox.CoxModelType)
                         Exit For
                     Else
-                        _plotHeight += 1
+                        _logRowCount += 1
                         ' The log grows by 50 rows, and Preserve keeps the steps already logged.
-                        If _plotHeight > _tiesCount Then
-                            _tiesCount += 50 : ReDim Preserve _poissonDetails(_tiesCount)
+                        If _logRowCount > _logCapacity Then
+                            _logCapacity += 50 : ReDim Preserve _poissonDetails(_logCapacity)
                         End If
-                        _poissonDetails(_plotHeight).Action = 1 : _poissonDetails(_plotHeight).Varin = _columnCount : _poissonDetails(_plotHeight).LogLike = _logLikelihood : _poissonDetails(_plotHeight).MX = _referenceCoxModel.NumActiveXs : _poissonDetails(_plotHeight).NumTerms = _randomSeed : _rowCount2 = _columnCount : _analysis.TermIn(_columnCount) = 1 : _secondaryCoxModel = CType(_referenceCoxModel.Clone, Cox.CoxModelType)
+                        _poissonDetails(_logRowCount).Action = 1 : _poissonDetails(_logRowCount).Varin = _bestTerm : _poissonDetails(_logRowCount).LogLike = _logLikelihood : _poissonDetails(_logRowCount).MX = _referenceCoxModel.NumActiveXs : _poissonDetails(_logRowCount).NumTerms = _stepIndex : _rowCount2 = _bestTerm : _analysis.TermIn(_bestTerm) = 1 : _secondaryCoxModel = CType(_referenceCoxModel.Clone, Cox.CoxModelType)
                         ' Method 2 also tries swaps once more than one X is active.
                         If _secondaryCoxModel.NumActiveXs > 1 And _analysis.SelectionMethod = 2 Then
                             ' Each accepted swap strictly raises _logLikelihood. No term set can
                             ' repeat, so the loop ends.
                             Do
-                                _gridRows = 0
-                                For _plotWidth = 1 To _analysis.DataSet.NumTerms
-                                    If LogLinearModelHelpers.IsTermSplittable(_plotWidth, _analysis.ModelHierarchy, _analysis.DataSet, _analysis.TermIn) = 1 Then
+                                _swapMade = 0
+                                For _removedTerm = 1 To _analysis.DataSet.NumTerms
+                                    If LogLinearModelHelpers.IsTermSplittable(_removedTerm, _analysis.ModelHierarchy, _analysis.DataSet, _analysis.TermIn) = 1 Then
                                         ' The term is taken out, and each other addable term is
                                         ' tried in its place.
-                                        _tableRowCount = 0 : _analysis.TermIn(_plotWidth) = 0
-                                        For _poissonIndex = 1 To _analysis.DataSet.NumTerms
-                                            If LogLinearModelHelpers.IsTermReadyToAdd(_poissonIndex, _analysis.ModelHierarchy, _analysis.DataSet, _analysis.TermIn) = 1 And _poissonIndex <> _plotWidth Then
-                                                _analysis.TermIn(_poissonIndex) = 1 : LogLinearModelHelpers.CollectDfVariables(_analysis.DataSet, _secondaryCoxModel.XDNum, _analysis.TermIn, _seriesCount) : _secondaryCoxModel.NumActiveXs = _seriesCount : CoxRegressionMethods.FitModel(_analysis, _secondaryCoxModel, _records, _panel)
+                                        _replacementTerm = 0 : _analysis.TermIn(_removedTerm) = 0
+                                        For _addedTerm = 1 To _analysis.DataSet.NumTerms
+                                            If LogLinearModelHelpers.IsTermReadyToAdd(_addedTerm, _analysis.ModelHierarchy, _analysis.DataSet, _analysis.TermIn) = 1 And _addedTerm <> _removedTerm Then
+                                                _analysis.TermIn(_addedTerm) = 1 : LogLinearModelHelpers.CollectDfVariables(_analysis.DataSet, _secondaryCoxModel.XDNum, _analysis.TermIn, _includedXCount) : _secondaryCoxModel.NumActiveXs = _includedXCount : CoxRegressionMethods.FitModel(_analysis, _secondaryCoxModel, _records, _panel)
                                                 If _logLikelihood < _secondaryCoxModel.LogLike Then
-                                                    _referenceCoxModel = CType(_secondaryCoxModel.Clone, Cox.CoxModelType) : _logLikelihood = _secondaryCoxModel.LogLike : _tableRowCount = _poissonIndex : _gridRows = 1 : _poissonSummaries(_randomSeed).LogLike = _secondaryCoxModel.LogLike : _poissonSummaries(_randomSeed).NumTerms = _randomSeed : _poissonSummaries(_randomSeed).NumXs = _secondaryCoxModel.NumActiveXs
-                                                    _plotHeight += 1
-                                                    If _plotHeight > _tiesCount Then
-                                                        _tiesCount += 50 : ReDim Preserve _poissonDetails(_tiesCount)
+                                                    _referenceCoxModel = CType(_secondaryCoxModel.Clone, Cox.CoxModelType) : _logLikelihood = _secondaryCoxModel.LogLike : _replacementTerm = _addedTerm : _swapMade = 1 : _poissonSummaries(_stepIndex).LogLike = _secondaryCoxModel.LogLike : _poissonSummaries(_stepIndex).NumTerms = _stepIndex : _poissonSummaries(_stepIndex).NumXs = _secondaryCoxModel.NumActiveXs
+                                                    _logRowCount += 1
+                                                    If _logRowCount > _logCapacity Then
+                                                        _logCapacity += 50 : ReDim Preserve _poissonDetails(_logCapacity)
                                                     End If
-                                                    _poissonDetails(_plotHeight).Action = 2 : _poissonDetails(_plotHeight).Varin = _poissonIndex : _poissonDetails(_plotHeight).VarOut = _plotWidth : _poissonDetails(_plotHeight).LogLike = _secondaryCoxModel.LogLike : _poissonDetails(_plotHeight).MX = _secondaryCoxModel.NumActiveXs : _poissonDetails(_plotHeight).NumTerms = _randomSeed
+                                                    _poissonDetails(_logRowCount).Action = 2 : _poissonDetails(_logRowCount).Varin = _addedTerm : _poissonDetails(_logRowCount).VarOut = _removedTerm : _poissonDetails(_logRowCount).LogLike = _secondaryCoxModel.LogLike : _poissonDetails(_logRowCount).MX = _secondaryCoxModel.NumActiveXs : _poissonDetails(_logRowCount).NumTerms = _stepIndex
                                                     ' The first improving swap is kept, not the best
                                                     ' one.
                                                     Exit For
                                                 End If
                                                 ' The trial term is undone before the next one is
                                                 ' tried.
-                                                _analysis.TermIn(_poissonIndex) = 0 : _secondaryCoxModel = CType(_referenceCoxModel.Clone, Cox.CoxModelType)
+                                                _analysis.TermIn(_addedTerm) = 0 : _secondaryCoxModel = CType(_referenceCoxModel.Clone, Cox.CoxModelType)
                                             End If
                                         Next
                                         ' If no replacement improved the fit, the removed term
                                         ' goes back in.
-                                        If _tableRowCount = 0 Then _analysis.TermIn(_plotWidth) = 1
+                                        If _replacementTerm = 0 Then _analysis.TermIn(_removedTerm) = 1
                                     End If
                                 Next
-                            Loop While _gridRows = 1
+                            Loop While _swapMade = 1
                         End If
                         _secondaryCoxModel.LLBest = _logLikelihood
                     End If

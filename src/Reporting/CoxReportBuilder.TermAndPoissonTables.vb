@@ -88,11 +88,11 @@ Partial Friend NotInheritable Class CoxReportBuilder
     End Sub
 
     Private Sub WritePoissonTable()
-        ReportSettings.PageLayout.OutputWidth = 7 + _plotHeight
+        ReportSettings.PageLayout.OutputWidth = 7 + _logRowCount
         _lineCount = 0
         ReportPrinter.AddSectionEntry(15, 15, _sectionCount, _sections)
         _document.FirstSectionTitle = 1
-        For _currentIndex = 1 To _plotHeight
+        For _currentIndex = 1 To _logRowCount
             If (_lineCount = 0) Then
                 _document.TitleRuler = _rulers(1)
                 ReportPrinter.WriteTitleBlock(_document)
@@ -155,7 +155,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
             ' Unlike the term table, this resets on every full page and on the last step, and each
             ' time adds a blank line.
             If ((_lineCount = ReportSettings.PageLayout.PageLimit) Or _
-                 _currentIndex = _plotHeight) Then
+                 _currentIndex = _logRowCount) Then
                 _lineCount = 0
                 ReportPrinter.WriteBlankLine(_document)
             End If

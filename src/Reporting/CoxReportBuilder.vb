@@ -20,7 +20,7 @@ Namespace Reporting
 		''' the Integer range throws OverflowException.
 		''' </summary>
 		Private _rowCount2 As Integer
-		Private _columnCount As Integer
+		Private _bestTerm As Integer
 		Private _analysis As Cox.RegressionProject
 
 		Private _outputIndex As Integer
@@ -44,7 +44,7 @@ Namespace Reporting
 		Private _censorCount As Integer
 		Private _eventCount As Integer
 		Private _degreesFreedom As Double
-		Private _strataIndex As Integer
+		Private _dfIndex As Integer
 		Private _pageIndex As Integer
 		Private _expBase As Double
 		Private _expLower As Double
@@ -64,14 +64,14 @@ Namespace Reporting
 		Private _legendPosition As Integer
 		Private _primaryScatterInput As ReportTypes.ScatPlotInType
 		Private _secondaryScatterInput As ReportTypes.ScatPlotInType
-		Private _plotWidth As Integer
-		Private _plotHeight As Integer
+		Private _removedTerm As Integer
+		Private _logRowCount As Integer
 		Private _marginLeft As Integer
 		Private _marginTop As Integer
 		Private _catIndex As Integer
 		Private _factorIndex As Integer
-		Private _seriesCount As Integer
-		Private _pointCount As Integer
+		Private _includedXCount As Integer
+		Private _candidateDfCount As Integer
 		Private _rowIndex2 As Integer
 		Private _rowIndex As Integer
 		Private _labelIndex As Integer
@@ -81,7 +81,7 @@ Namespace Reporting
 		Private _logLikelihood As Double
 		Private _degreesOfFreedom As Integer
 		Private _stratumCount As Integer
-		Private _tiesCount As Integer
+		Private _logCapacity As Integer
 		Private _sheetRowCount As Integer
 		Private _outputFileName As String
 		Private _exportFormat As Integer
@@ -89,7 +89,7 @@ Namespace Reporting
 		Private _secondaryCoxModel As Cox.CoxModelType
 		Private _referenceCoxModel As Cox.CoxModelType
 		Private _rowCount As Integer
-		Private _randomSeed As Integer
+		Private _stepIndex As Integer
 		Private _foldCount As Integer
 		Private _minimumCount As Integer
 		Private _maximumCount As Integer
@@ -100,7 +100,7 @@ Namespace Reporting
 		Private _records() As Cox.CoxRegDataType
 		Private _headerRow() As Object
 		Private _footerValues() As Object
-		Private _poissonIndex As Integer
+		Private _addedTerm As Integer
 		Private _poissonDetails() As PoissonModels.PoisSSDetType
 		Private _sampleCountTotal As Integer
 		Private _pValue As Double
@@ -129,8 +129,8 @@ Namespace Reporting
 		Private _axisPrecision As Integer
 		Private _gridColumns As Integer
 
-		Private _gridRows As Integer
-		Private _tableRowCount As Integer
+		Private _swapMade As Integer
+		Private _replacementTerm As Integer
 		Private _startTime As Double
 		Private _layoutSettings As ReportTypes.AxisSettingsType
 		Private _termIndex As Integer
