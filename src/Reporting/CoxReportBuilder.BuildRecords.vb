@@ -8,7 +8,7 @@ Namespace Reporting
         ''' </summary>
         Private Sub BuildRecords()
             _dateFormat = ""
-            ReDim _extraValues(_stratumCount)
+            ReDim _extraValues(_maxVarNo)
 
             ReDim _columnWidths(_analysis.MaxVarNo)
             For _currentIndex = 1 To _analysis.MaxVarNo
@@ -122,8 +122,8 @@ Namespace Reporting
                             End If
                             If _analysis.NumCatVars > 0 Then
                                 For _factorIndex = 1 To _analysis.NumCatVars
-                                    _marginLeft = _factorIndex + _analysis.NumXVars
-                                    With _analysis.Mdl.Vars(_marginLeft)
+                                    _factorVarIndex = _factorIndex + _analysis.NumXVars
+                                    With _analysis.Mdl.Vars(_factorVarIndex)
                                         ' RowTotals.Total advances in step with N1, so this addresses the
                                         ' same record as the enclosing With.
                                         LogLinearModelHelpers.AddUniqueObject(_extraValues(.Var.VarNo), .Var.DataType, _analysis.Mdl.Cat(_factorIndex).NumC, _analysis.Mdl.Cat(_factorIndex).C, _records(_analysis.RowTotals.Total).CI(_factorIndex))

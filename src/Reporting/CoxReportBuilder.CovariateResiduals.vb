@@ -3,7 +3,7 @@ Namespace Reporting
     Partial Friend NotInheritable Class CoxReportBuilder
 
         ''' <summary>
-        ''' Prints one residual table for the covariates _firstIndex.._degreesOfFreedom, with
+        ''' Prints one residual table for the covariates _firstIndex.._lastIndex, with
         ''' headings at the start and again after each page reset.
         ''' </summary>
         Private Sub PrintReport()
@@ -51,7 +51,7 @@ Namespace Reporting
                         ' Each covariate takes two cells, the value and then its bar, starting at
                         ' cell 3. With three covariates per block, cells 3 to 8 are filled. For
                         ' block 4..6, the covariates land in cells 3/4, 5/6 and 7/8.
-                        For _columnIndex = _firstIndex To _degreesOfFreedom
+                        For _columnIndex = _firstIndex To _lastIndex
                             _outputIndex = _outputIndex + 2
                             If _reportMode = 1 Then
                                 _cellValues(_outputIndex) = ValueFormatter.FormatValue(.ResidS(_columnIndex), _labels(7))
@@ -90,7 +90,7 @@ Namespace Reporting
                             _headerRow(2) = ""
                             _footerValues(2) = _analysis.AnalysisVariableName
                             _outputIndex = 1
-                            For _columnIndex = _firstIndex To _degreesOfFreedom
+                            For _columnIndex = _firstIndex To _lastIndex
                                 _outputIndex = _outputIndex + 2
                                 _headerRow(_outputIndex) = StringTable.GetString(568667)
                                 ' Labels longer than 10 characters are replaced by a fixed string
@@ -129,22 +129,22 @@ Namespace Reporting
                 Exit Sub
             End If
 
-            _legendPosition = 3
+            _blockSize = 3
             _document.FirstSectionTitle = 1
 
-            ' Covariates are printed in blocks of _legendPosition (3). With NumActiveXs = 7, the
-            ' blocks are 1-3, 4-6 and 7-7. _degreesOfFreedom is clamped to the last covariate
+            ' Covariates are printed in blocks of _blockSize (3). With NumActiveXs = 7, the
+            ' blocks are 1-3, 4-6 and 7-7. _lastIndex is clamped to the last covariate
             ' index.
-            For _marginTop = 1 To _model.NumActiveXs Step _legendPosition
-                _firstIndex = _marginTop
-                _degreesOfFreedom = _firstIndex + _legendPosition - 1
-                If _degreesOfFreedom > _model.NumActiveXs Then
-                    _degreesOfFreedom = _model.NumActiveXs
+            For _blockStart = 1 To _model.NumActiveXs Step _blockSize
+                _firstIndex = _blockStart
+                _lastIndex = _firstIndex + _blockSize - 1
+                If _lastIndex > _model.NumActiveXs Then
+                    _lastIndex = _model.NumActiveXs
                 End If
 
                 Call PrintReport()
 
-            Next _marginTop
+            Next _blockStart
 
         End Sub
 

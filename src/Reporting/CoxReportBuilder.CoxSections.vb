@@ -73,18 +73,18 @@ Namespace Reporting
 		End Sub
 
 		Private Sub WriteSummary()
-			_outputFileName = ""
+			_modelEquation = ""
 			For _currentIndex = 1 To _model.NumActiveXs
 				' The first term gets no joining string in front of it.
-				If Len(_outputFileName) = 0 Then
-					_outputFileName = Trim(_model.B(_currentIndex)) & StringTable.GetString(193246) & _analysis.DataSet.df(_model.XDNum(_currentIndex)).Label
+				If Len(_modelEquation) = 0 Then
+					_modelEquation = Trim(_model.B(_currentIndex)) & StringTable.GetString(193246) & _analysis.DataSet.df(_model.XDNum(_currentIndex)).Label
 				Else
 					' The extra string goes only before non-negative coefficients, because a
 					' negative coefficient's text already starts with its own minus sign.
 					If _model.B(_currentIndex) >= 0 Then
-						_outputFileName = _outputFileName & StringTable.GetString(959485)
+						_modelEquation = _modelEquation & StringTable.GetString(959485)
 					End If
-					_outputFileName = _outputFileName & StringTable.GetString(50054) & Trim(_model.B(_currentIndex)) & StringTable.GetString(193246) & _analysis.DataSet.df(_model.XDNum(_currentIndex)).Label
+					_modelEquation = _modelEquation & StringTable.GetString(50054) & Trim(_model.B(_currentIndex)) & StringTable.GetString(193246) & _analysis.DataSet.df(_model.XDNum(_currentIndex)).Label
 				End If
 			Next
 
@@ -97,8 +97,8 @@ Namespace Reporting
 
 			ReportPrinter.WriteSectionTitle(StringTable.GetString(867446), 0, _document)
 			ReportPrinter.ApplyFormatting(_document, 0, 0)
-			_outputFileName = StringTable.GetString(959490) & _outputFileName & StringTable.GetString(561758)
-			ReportPrinter.WriteCells(_outputFileName, 0, _document)
+			_modelEquation = StringTable.GetString(959490) & _modelEquation & StringTable.GetString(561758)
+			ReportPrinter.WriteCells(_modelEquation, 0, _document)
 			ReportPrinter.WriteBlankLine(_document)
 
 			ReportPrinter.WriteCells(StringTable.GetString(959501), 0, _document)
@@ -106,7 +106,7 @@ Namespace Reporting
 			ReportPrinter.WriteCells(StringTable.GetString(959754), 0, _document)
 			ReportPrinter.WriteCells(StringTable.GetString(959952), 0, _document)
 			ReportPrinter.WriteBlankLine(_document)
-			_outputFileName = ""
+			_modelEquation = ""
 		End Sub
 
 	End Class

@@ -281,14 +281,14 @@ Namespace Reporting
             _analysis.Report.VLab(0) = StringTable.GetString(387269)
 
             ReDim _valueEntries(_analysis.LastVarUsed)
-            _stratumCount = 0
+            _maxVarNo = 0
 
             For _currentIndex = 1 To _analysis.LastVarUsed
                 _analysis.Report.VLab(_currentIndex) = ColumnWriter.FormatFactor(_analysis.Report.Vars(_currentIndex), _highlightIndex, 0)
                 _valueEntries(_currentIndex) = _analysis.Report.Vars(_currentIndex).Var.Clone
-                ' After this loop _stratumCount holds the largest VarNo among the used variables.
-                If _stratumCount < _analysis.Report.Vars(_currentIndex).Var.VarNo Then
-                    _stratumCount = _analysis.Report.Vars(_currentIndex).Var.VarNo
+                ' After this loop _maxVarNo holds the largest VarNo among the used variables.
+                If _maxVarNo < _analysis.Report.Vars(_currentIndex).Var.VarNo Then
+                    _maxVarNo = _analysis.Report.Vars(_currentIndex).Var.VarNo
                 End If
             Next
 

@@ -61,13 +61,13 @@ Namespace Reporting
 		Private _covariateIndex As Integer
 		Private _headerRows As Integer
 		Private _decimalPlaces As Integer
-		Private _legendPosition As Integer
+		Private _blockSize As Integer
 		Private _primaryScatterInput As ReportTypes.ScatPlotInType
 		Private _secondaryScatterInput As ReportTypes.ScatPlotInType
 		Private _removedTerm As Integer
 		Private _logRowCount As Integer
-		Private _marginLeft As Integer
-		Private _marginTop As Integer
+		Private _factorVarIndex As Integer
+		Private _blockStart As Integer
 		Private _catIndex As Integer
 		Private _factorIndex As Integer
 		Private _includedXCount As Integer
@@ -79,11 +79,11 @@ Namespace Reporting
 		Private _previousValue As Double
 		Private _lineCount As Integer
 		Private _logLikelihood As Double
-		Private _degreesOfFreedom As Integer
-		Private _stratumCount As Integer
+		Private _lastIndex As Integer
+		Private _maxVarNo As Integer
 		Private _logCapacity As Integer
 		Private _sheetRowCount As Integer
-		Private _outputFileName As String
+		Private _modelEquation As String
 		Private _exportFormat As Integer
 		Private _model As Cox.CoxModelType
 		Private _secondaryCoxModel As Cox.CoxModelType
