@@ -8,13 +8,13 @@ Namespace Reporting
         ''' </summary>
         Private Sub BuildRecords()
             _dateFormat = ""
-            ReDim _extraValues(_maxVarNo)
+            ReDim _recordValues(_maxVarNo)
 
-            ReDim _columnWidths(_analysis.MaxVarNo)
+            ReDim _varNumbers(_analysis.MaxVarNo)
             For _currentIndex = 1 To _analysis.MaxVarNo
                 ' Each model variable's column number is kept here so that covariate values can be
-                ' taken from _extraValues by position.
-                _columnWidths(_currentIndex) = _analysis.Mdl.Vars(_currentIndex).Var.VarNo
+                ' taken from _recordValues by position.
+                _varNumbers(_currentIndex) = _analysis.Mdl.Vars(_currentIndex).Var.VarNo
             Next
             ReDim _analysis.Mdl.Cat(_analysis.NumCatVars)
             ' Sized for every row up front and trimmed to N1 once the kept rows are known.
@@ -46,14 +46,14 @@ Namespace Reporting
                     NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(920181) & CStr(_rowIndex2))
                 End If
                 If FilterEngine.IsRowAllowed(_rowIndex2) Then
-                    CellWriter.ReadRecord(_rowIndex2, _analysis.MaxVarNo, _valueEntries, _extraValues, _exportFormat)
+                    CellWriter.ReadRecord(_rowIndex2, _analysis.MaxVarNo, _valueEntries, _recordValues, _missingCount)
                     ' A positive flag from ReadRecord is narrowed here. The row is dropped only
                     ' when a category or covariate value is missing.
-                    If _exportFormat > 0 Then
-                        _exportFormat = 0
+                    If _missingCount > 0 Then
+                        _missingCount = 0
                         For _currentIndex = 1 To _analysis.NumCatVars + _analysis.NumXVars
                             If _valueEntries(_currentIndex).IsMissing Then
-                                _exportFormat = 1
+                                _missingCount = 1
                                 Exit For
                             End If
                         Next
@@ -64,7 +64,7 @@ Namespace Reporting
                         ' The censor text is trimmed and upper-cased before it is compared. Blank
                         ' text means missing (-1), and text matching neither label falls back to
                         ' CensorCode.
-                        _categoryText = UCase(Trim(CStr(_extraValues(_analysis.CensorCol))))
+                        _categoryText = UCase(Trim(CStr(_recordValues(_analysis.CensorCol))))
                         If _categoryText = "" Then
                             _censorCode = -1
                         ElseIf _categoryText = _analysis.StrCensor Then
@@ -87,7 +87,7 @@ Namespace Reporting
                         End If
                     End If
                     If _analysis.EntryTimeCol > 0 Then
-                        _startTime = CDbl(_extraValues(_analysis.EntryTimeCol))
+                        _startTime = CDbl(_recordValues(_analysis.EntryTimeCol))
                         ' Negative entry times are clamped to zero.
                         If _startTime < 0 Then
                             _startTime = 0.0#
@@ -95,13 +95,13 @@ Namespace Reporting
                     Else
                         _startTime = 0.0#
                     End If
-                    If _exportFormat = 0 Then
+                    If _missingCount = 0 Then
                         _analysis.N1 = _analysis.N1 + 1
                         _analysis.RowTotals.Total = _analysis.RowTotals.Total + 1
                         With _records(_analysis.N1)
                             .Row = _rowIndex2
                             .Censor = _censorCode
-                            .Time = CDbl(_extraValues(_analysis.TimeCol))
+                            .Time = CDbl(_recordValues(_analysis.TimeCol))
                             ' A non-positive time marks the row as missing, so it counts toward no
                             ' deaths or censored totals.
                             If .Time <= 0.0# Then
@@ -117,7 +117,7 @@ Namespace Reporting
                             If _analysis.NumXVars > 0 Then
                                 For _currentIndex = 1 To _analysis.NumXVars
                                     _covariateIndex = _currentIndex
-                                    .X(_covariateIndex) = CDbl(_extraValues(_columnWidths(_currentIndex)))
+                                    .X(_covariateIndex) = CDbl(_recordValues(_varNumbers(_currentIndex)))
                                 Next
                             End If
                             If _analysis.NumCatVars > 0 Then
@@ -126,12 +126,12 @@ Namespace Reporting
                                     With _analysis.Mdl.Vars(_factorVarIndex)
                                         ' RowTotals.Total advances in step with N1, so this addresses the
                                         ' same record as the enclosing With.
-                                        LogLinearModelHelpers.AddUniqueObject(_extraValues(.Var.VarNo), .Var.DataType, _analysis.Mdl.Cat(_factorIndex).NumC, _analysis.Mdl.Cat(_factorIndex).C, _records(_analysis.RowTotals.Total).CI(_factorIndex))
+                                        LogLinearModelHelpers.AddUniqueObject(_recordValues(.Var.VarNo), .Var.DataType, _analysis.Mdl.Cat(_factorIndex).NumC, _analysis.Mdl.Cat(_factorIndex).C, _records(_analysis.RowTotals.Total).CI(_factorIndex))
                                     End With
                                 Next
                             End If
                             If _analysis.WeightCol > 0 Then
-                                .Weight = CDbl(_extraValues(_analysis.WeightCol))
+                                .Weight = CDbl(_recordValues(_analysis.WeightCol))
                                 ' A non-positive weight marks the row as missing, just as a bad
                                 ' time does.
                                 If .Weight <= 0.0# Then

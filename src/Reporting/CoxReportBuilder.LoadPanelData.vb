@@ -126,13 +126,13 @@ Namespace Reporting
                 _columnGap = 2
             End If
 
-            _minimumCount = 13
-            ReDim _labels(_minimumCount)
+            _labelCount = 13
+            ReDim _labels(_labelCount)
 
             ' Each 3-character slice of the string is read with Val as a cell index for label 1 to
             ' 13. A slice that reads as 0 or less leaves that label unset. A cell value n > 0
             ' names column n - 1, so the cell stores a 1-based column.
-            For _currentIndex = 1 To _minimumCount
+            For _currentIndex = 1 To _labelCount
                 _catIndex = Val(Mid(StringTable.GetString(958384), 1 + (_currentIndex - 1) * 3, 3))
                 If _catIndex > 0 Then
                     _covariateCount = _chartSeries(_catIndex).pDataValue(0)
@@ -149,8 +149,8 @@ Namespace Reporting
                 End If
             Next
 
-            MathHelper.ParseAlpha(_chartSeries(205).pDataValue(0), _analysis.Alpha, _decimalPlaces)
-            MathHelper.ParseAlpha(_chartSeries(209).pDataValue(0), _analysis.Alpha1, _decimalPlaces)
+            MathHelper.ParseAlpha(_chartSeries(205).pDataValue(0), _analysis.Alpha, _parseStatus)
+            MathHelper.ParseAlpha(_chartSeries(209).pDataValue(0), _analysis.Alpha1, _parseStatus)
 
             ' This is the two-sided critical value. For Alpha = 0.05 the quantile of 0.025 is
             ' about -1.96, so ZAlpha is 1.96.

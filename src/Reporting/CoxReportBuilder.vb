@@ -60,7 +60,7 @@ Namespace Reporting
 		Private _currentIndex As Integer
 		Private _covariateIndex As Integer
 		Private _headerRows As Integer
-		Private _decimalPlaces As Integer
+		Private _parseStatus As Integer
 		Private _blockSize As Integer
 		Private _primaryScatterInput As ReportTypes.ScatPlotInType
 		Private _secondaryScatterInput As ReportTypes.ScatPlotInType
@@ -84,14 +84,14 @@ Namespace Reporting
 		Private _logCapacity As Integer
 		Private _sheetRowCount As Integer
 		Private _modelEquation As String
-		Private _exportFormat As Integer
+		Private _missingCount As Integer
 		Private _model As Cox.CoxModelType
 		Private _secondaryCoxModel As Cox.CoxModelType
 		Private _referenceCoxModel As Cox.CoxModelType
 		Private _rowCount As Integer
 		Private _stepIndex As Integer
 		Private _foldCount As Integer
-		Private _minimumCount As Integer
+		Private _labelCount As Integer
 		Private _maximumCount As Integer
 		Private _resultCount As Integer
 		Private _dataRowCount As Integer
@@ -145,9 +145,9 @@ Namespace Reporting
 		Private _groupLabels() As String
 		Private _labelNames() As String
 		Private _cellFormats() As Object
-		Private _columnWidths() As Integer
+		Private _varNumbers() As Integer
 		Private _caption2 As String
-		Private _extraValues() As Object
+		Private _recordValues() As Object
 		Private _auxiliaryFactors() As Factors.FactorType
 		Private _summaryValues() As Object
 		Private _footnote As String
