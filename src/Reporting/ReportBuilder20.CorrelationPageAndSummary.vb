@@ -136,17 +136,17 @@ Partial Friend NotInheritable Class ReportBuilder20
         If _showFactorNames = 1 Then
             _runCount = _groupCounts(1)
             ' This guard avoids dividing by zero in the mean below. When the group is empty,
-            ' _criticalValue and _varianceValues keep their earlier values.
+            ' _valueSum and _varianceValues keep their earlier values.
             If _runCount > 0 Then
-                _criticalValue = 0
+                _valueSum = 0
                 Dim i As Integer
                 For i = 1 To _runCount
-                    _criticalValue = _criticalValue + _sampleValues(i)
+                    _valueSum = _valueSum + _sampleValues(i)
                     _varianceValues(i) = _sampleValues(i)
                 Next i
                 ' Slot 0 holds the mean, and the loop below reads it, so it must be set before any
                 ' deviation is taken. For values 2, 4, 6 the sum is 12 and the mean is 4.
-                _varianceValues(0) = _criticalValue / _runCount
+                _varianceValues(0) = _valueSum / _runCount
                 For i = 1 To _runCount
                     ' This overwrites each copied value with its deviation, so 2, 4, 6 becomes -2,
                     ' 0, 2.

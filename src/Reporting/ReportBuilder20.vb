@@ -147,7 +147,7 @@ Partial Friend NotInheritable Class ReportBuilder20
     Dim _sumOfSquares() As Double
     Dim _totalsByGroup() As Double
     Dim _storageMode As SectionVariable.StorageType
-    Dim _criticalValue As Double
+    Dim _valueSum As Double
     Dim _sampleMax As Integer
     Dim _tableValues(,) As Object
     Dim _rowCount As Integer
