@@ -424,7 +424,6 @@ Partial Public NotInheritable Class PanelFrm
 					Case 5
 						ResponseFile = CStr(ControlDefs(5).ParagraphValues(0))
 						CleanFile = 0
-						' Index 5 uses FileListSelect, while indexes 1 and 3 use FileListSelect.
 						Dim ListFileCheck As DialogResult = CellWriter.FileListSelect(ResponseFile, CleanFile, DataTypes._FileList.RENLEVO_8)
 						If ListFileCheck <> Windows.Forms.DialogResult.OK Then Exit Sub
 						Me.Textbox1(Index).Text = ResponseFile
