@@ -100,7 +100,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                End If
             End If
             If (_shearStepCount <> 0) Then
-               WriteOutOfControlPoints()
+               WriteExceptionRows()
             End If
          End If
       Next CurrentSubgroup

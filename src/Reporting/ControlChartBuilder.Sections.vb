@@ -12,7 +12,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
     End Enum
 
     ''' <summary>The out-of-control points of subgroup CurrentSubgroup (ControlChartRules.WriteExceptionRows).</summary>
-    Private Sub WriteOutOfControlPoints()
+    Private Sub WriteExceptionRows()
         ControlChartRules.WriteExceptionRows(CurrentSubgroup, Parameters, XbarTypes, _headerNames, _releaseIndices(CurrentSubgroup), _supportIndices(CurrentSubgroup), Alignment, Captions, Rulers, SectionCount, Sections, Document, _panel)
     End Sub
 

@@ -105,7 +105,7 @@ Namespace Reporting
                     End If
 
                     If _rPlotEnabled <> 0 Then
-                        WriteOutOfControlPoints()
+                        WriteExceptionRows()
                     End If
 
                 End If

@@ -17,7 +17,7 @@ Namespace Reporting
         End Sub
 
         ''' <summary>The out-of-control points of segment ChartIndex (ControlChartRules.WriteExceptionRows).</summary>
-        Private Sub WriteOutOfControlPoints()
+        Private Sub WriteExceptionRows()
             ControlChartRules.WriteExceptionRows(ChartIndex, ChartParameters, ChartStatistics, RunLabels, _classMarks(ChartIndex), _sampleOrder(ChartIndex), _iterationCount, _columnHeaders, _rulers, _sectionCount, _sectionList, _header, ChartPanel)
         End Sub
 

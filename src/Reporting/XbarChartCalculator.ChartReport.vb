@@ -205,7 +205,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
                 End If
 
                 If Span <> 0 Then
-                    WriteOutOfControlPoints()
+                    WriteExceptionRows()
                 End If
             End If
         Next _rowIndex

@@ -17,7 +17,7 @@ Namespace Reporting
         End Sub
 
         ''' <summary>The out-of-control points of segment _rowIndex (ControlChartRules.WriteExceptionRows).</summary>
-        Private Sub WriteOutOfControlPoints()
+        Private Sub WriteExceptionRows()
             ControlChartRules.WriteExceptionRows(_rowIndex, _parameters, XbarPoints, Names, SupportIds(_rowIndex), NodeIds(_rowIndex), StepIndex, _messages, _rulers, Sampling, SectionList, HeadKind, _panel)
         End Sub
 
