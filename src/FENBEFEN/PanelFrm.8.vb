@@ -47,7 +47,7 @@ Partial Public NotInheritable Class PanelFrm
                 ' The guide and menu controls are restored to their normal look before the run
                 ' starts.
                 GetGreenButton().ForeColor = System.Drawing.Color.White
-                GetRunProcMenu().BackColor = NoColor
+                GetAboutMenu().BackColor = NoColor
                 GetRunMenu().BackColor = NoColor
 
                 GetButtonOrangeA2().Text = Reporting.StringTable.GetString(328985)

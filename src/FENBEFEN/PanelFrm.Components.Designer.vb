@@ -86,7 +86,7 @@ Partial Public NotInheritable Class PanelFrm
     Friend WithEvents TitleLabel As RENLEVO1.LabelNC
     Friend WithEvents ViewMenu As System.Windows.Forms.ToolStripMenuItem
 
-    Friend Function GetRunProcMenu() As System.Windows.Forms.ToolStripMenuItem
+    Friend Function GetAboutMenu() As System.Windows.Forms.ToolStripMenuItem
         Return Menu_Run_RunProc
     End Function
 

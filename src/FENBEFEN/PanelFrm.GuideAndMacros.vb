@@ -42,7 +42,7 @@ Partial Public NotInheritable Class PanelFrm
                 GetButtonOrangeA2().Image = DpiScaler.ApplyOpacity(Icons.GuideMe_Small, 1, True)
                 GetGreenButton().BackColor = Color.Transparent
                 GetGreenButton().ForeColor = Color.White
-                GetRunProcMenu().BackColor = menuColor
+                GetAboutMenu().BackColor = menuColor
                 GetRunMenu().BackColor = menuColor
                 GetButtonOrangeB2().Enabled = False
                 GetButtonOrangeC2().Enabled = False
@@ -101,7 +101,7 @@ Partial Public NotInheritable Class PanelFrm
         If _guideSession.HighlightMode = 1 Then
             GetButtonOrangeB2().Enabled = False
             GetGreenButton().ForeColor = Color.Yellow
-            GetRunProcMenu().BackColor = _guideSession.ActiveMenuColor
+            GetAboutMenu().BackColor = _guideSession.ActiveMenuColor
             GetRunMenu().BackColor = _guideSession.ActiveMenuColor
             Dim bFocus As Boolean
             Menu_Help_GuideMe_Forward.Enabled = False
@@ -114,7 +114,7 @@ Partial Public NotInheritable Class PanelFrm
             End If
         Else
             GetGreenButton().ForeColor = Color.White
-            GetRunProcMenu().BackColor = menuColor
+            GetAboutMenu().BackColor = menuColor
             GetRunMenu().BackColor = menuColor
             GetButtonOrangeB2().Enabled = True
             Menu_Help_GuideMe_Forward.Enabled = True

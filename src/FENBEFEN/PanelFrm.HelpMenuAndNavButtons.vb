@@ -223,7 +223,7 @@ Partial Public NotInheritable Class PanelFrm
         If UseDpiScaling = True Then
             Select Case CType(sender, Button).Name
                 Case GetGreenButton().Name
-                    GetRunProcMenu().PerformClick()
+                    GetAboutMenu().PerformClick()
                 Case GetRedButton().Name
                     GetAbortMenu().PerformClick()
                 Case GetSaveButton().Name

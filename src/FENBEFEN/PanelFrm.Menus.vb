@@ -70,7 +70,7 @@ Partial Public NotInheritable Class PanelFrm
                 pnl.GetRedButton().Visible = Not DoEnable
                 pnl.GetGreenButton().Enabled = DoEnable
                 pnl.GetRedButton().Enabled = Not DoEnable
-                pnl.GetRunProcMenu().Visible = DoEnable
+                pnl.GetAboutMenu().Visible = DoEnable
                 pnl.GetAbortMenu().Visible = Not DoEnable
                 pnl.GetAutoSaveSettingsMenu().Enabled = DoEnable
             Else
@@ -157,7 +157,7 @@ Partial Public NotInheritable Class PanelFrm
         ButtonMetrics.CollectPageNames(m, s, ProcIdNum)
         ButtonMetrics.PopulateButtons(m, s, ProcIdNum)
 
-        AddHandler GetRunProcMenu().Click, AddressOf OnRunClick
+        AddHandler GetAboutMenu().Click, AddressOf OnRunClick
         AddHandler GetAbortMenu().Click, AddressOf OnRunClick
 
         AddHandler GetAutoSaveSettingsMenu().Click, AddressOf OnAutoSaveSettingsClick

@@ -291,7 +291,7 @@ Public Class DesignTests
         Using closer As New Timer With {.Interval = 500}
             AddHandler closer.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList().ForEach(Sub(f) f.Close())
             closer.Start()
-            panel.GetRunProcMenu().PerformClick()
+            panel.GetAboutMenu().PerformClick()
         End Using
         panel.Close()
     End Sub

@@ -19,7 +19,7 @@ Public Class MultivariateTests
         Using closer As New Timer With {.Interval = 500}
             AddHandler closer.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList().ForEach(Sub(f) f.Close())
             closer.Start()
-            panel.GetRunProcMenu().PerformClick()
+            panel.GetAboutMenu().PerformClick()
         End Using
         panel.Close()
         Return ReportRun.ReportText()

@@ -106,7 +106,7 @@ Public Class NavigatorTests
         Dim panel As FENBEFEN.PanelFrm = OpenPanel(Navigator().P_056_CorrMat_1, 56)
         Dim captions As List(Of String) = panel.MenuStrip1.Items.Cast(Of ToolStripItem)().Select(Function(i) i.Text).ToList()
         Assert.Equal(captions.Distinct().Count(), captions.Count)
-        Assert.Same(panel.GetRunMenu(), panel.GetRunProcMenu().OwnerItem)
+        Assert.Same(panel.GetRunMenu(), panel.GetAboutMenu().OwnerItem)
         Assert.Same(panel.GetRunMenu(), panel.GetAbortMenu().OwnerItem)
         panel.Menu_File.DropDownItems.Cast(Of ToolStripItem)().First(Function(i) i.Text = "Close").PerformClick()
         Assert.True(panel.IsDisposed)

@@ -87,11 +87,11 @@ Public Class SpineTests
                                         modal.ForEach(Sub(f) f.Close())
                                     End Sub
             closer.Start()
-            panel.GetRunProcMenu().PerformClick()
+            panel.GetAboutMenu().PerformClick()
         End Using
         Assert.Equal(1, shown)
         Assert.Equal(0, ReportSettings.ProcedureRunState)
-        Assert.True(panel.GetRunProcMenu().Enabled)
+        Assert.True(panel.GetAboutMenu().Enabled)
         panel.Close()
     End Sub
 
