@@ -289,8 +289,8 @@ Partial Public NotInheritable Class ReferenceIntervals
                     WriteTwoSidedNonparametricIntervals(1)
                 End If
                 If _marginRight <> 0 Then
-                    ExportIntervals(0)
-                    ExportIntervals(1)
+                    WriteTwoSidedRobustIntervals(0)
+                    WriteTwoSidedRobustIntervals(1)
                 End If
             Case 1, 2 'One sided.
                 If _marginLeft <> 0 Then

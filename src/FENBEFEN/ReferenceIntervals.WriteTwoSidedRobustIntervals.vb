@@ -3,7 +3,7 @@ Imports Reporting
 Namespace FENBEFEN
 Partial Public NotInheritable Class ReferenceIntervals
 
-    Private Sub ExportIntervals(ByVal reportMode As Integer)
+    Private Sub WriteTwoSidedRobustIntervals(ByVal reportMode As Integer)
 
         Dim J As Integer
 
