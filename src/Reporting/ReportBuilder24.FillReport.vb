@@ -65,9 +65,9 @@ Partial Friend NotInheritable Class ReportBuilder24
 		
 		' _reportMode is set just before each call, so each call reads its own value (1 or 2).
 		If _annotationItems(226).ParagraphValues(0) <> 0 Then _reportMode = 1 : FillMatrixPage()
-		If _annotationItems(227).ParagraphValues(0) <> 0 Then _reportMode = 1 : BuildSectionTable()
+		If _annotationItems(227).ParagraphValues(0) <> 0 Then _reportMode = 1 : WriteEigenvalueTable()
 		If _annotationItems(228).ParagraphValues(0) <> 0 Then _reportMode = 2 : FillMatrixPage()
-		If _annotationItems(229).ParagraphValues(0) <> 0 Then _reportMode = 2 : BuildSectionTable()
+		If _annotationItems(229).ParagraphValues(0) <> 0 Then _reportMode = 2 : WriteEigenvalueTable()
 		
 		If _modelResults.Rob.Active Then
 			' The value 5 is used only when robust output is active; 1 to 4 follow

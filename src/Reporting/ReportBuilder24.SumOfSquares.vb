@@ -1,7 +1,7 @@
 Namespace Reporting
     Partial Friend NotInheritable Class ReportBuilder24
 
-        Private Sub BuildSectionTable()
+        Private Sub WriteEigenvalueTable()
             Dim ruler As ReportTypes.RulerType
 
             NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(611415))
