@@ -3,7 +3,7 @@ Partial Friend NotInheritable Class ChartBuilder4
 
     ''' <summary>The chart of the second pass, drawn after its values are stored.</summary>
     Private Sub DrawSecondPassChart()
-        WriteNotes()
+        WriteNoteAndXbarChart()
     End Sub
 
     ''' <summary>

@@ -1,7 +1,7 @@
 Namespace Reporting
 Partial Friend NotInheritable Class ChartBuilder4
 
-	Private Sub WriteNotes()
+	Private Sub WriteNoteAndXbarChart()
 
 		Call NoteWriter.AppendText(ParentPanel.RichTextBox_Notes, StringTable.GetString(809633))
 
