@@ -507,7 +507,7 @@ Namespace Reporting
             If Len(FormatText) > 0 Then GoTo Error1
             GridRows = 1
 
-            ' Only the second pass converts values and computes limits before drawing; the first
+            ' Only the second pass stores the Xbar values in the sheet before drawing; the first
             ' pass draws straight from ComputeChartData.
             ConvertXbarValues()
             DrawSecondPassChart()
