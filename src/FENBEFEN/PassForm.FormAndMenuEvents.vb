@@ -307,13 +307,13 @@ Partial Public NotInheritable Class PassForm
         AppContext.ActiveDocument.OptionsFrm.Dispose()
     End Sub
 
-    Private Sub ResetBusyState(ByVal sender As Object, ByVal e As EventArgs) Handles Menu_Home_Exit.Click
+    Private Sub HandleExitClick(ByVal sender As Object, ByVal e As EventArgs) Handles Menu_Home_Exit.Click
         Application.DoEvents()
         _isInitialized = False
         ConfigLoader.ExitApp()
     End Sub
 
-    Private Sub HandleRefreshClick(ByVal sender As Object, ByVal e As EventArgs) Handles Menu_View_ToolBar.Click
+    Private Sub HandleToolBarClick(ByVal sender As Object, ByVal e As EventArgs) Handles Menu_View_ToolBar.Click
         Application.DoEvents()
         TogglePanel()
     End Sub
