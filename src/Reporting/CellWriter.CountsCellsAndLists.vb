@@ -143,14 +143,10 @@ Partial Module CellWriter
     End Sub
 
     ''' <summary>Lets a number column's cells take typed numbers as numbers (no cell type of their own).</summary>
-    Sub ApplyNumberFormat(ByVal varNo As Integer)
+    Sub ResetColumnFormat(ByVal varNo As Integer)
         If varNo < 1 Then Exit Sub
         If varNo > DataSheet.ColumnCount Then DataSheet.ColumnCount = varNo
         DataSheet.Columns(varNo - 1).CellType = Nothing
-    End Sub
-
-    Sub ResetColumnFormat(ByVal varNo As Integer)
-        ApplyNumberFormat(varNo)
     End Sub
 
     '---------------------------------------------------------------- saving cells to a file and the clipboard

@@ -139,7 +139,7 @@ Partial Friend NotInheritable Class ImportForm
 										ElseIf j = 5 Then
 											CellWriter.SetColumnProperty(GetSpecialDataType(np), ImportModels.ChartColumnCodes.ConfigKey, np)
 											If GetSpecialDataType(np) = DataTypes.DataKind.Number Then
-												CellWriter.ApplyNumberFormat(np)
+												CellWriter.ResetColumnFormat(np)
 											End If
 										ElseIf j = 6 Then
 											CellWriter.SetColumnProperty(buf, ImportModels.ChartColumnCodes.Labels, np)
