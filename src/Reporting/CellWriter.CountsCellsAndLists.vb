@@ -232,7 +232,7 @@ Partial Module CellWriter
         End If
     End Sub
 
-    Sub DatasheetDisplayed(ByVal shown As Boolean)
+    Sub SetDatasheetVisible(ByVal shown As Boolean)
         AppContext.ActiveDocument.GridWindow.SpreadControl.Visible = shown
     End Sub
 

@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class ImportForm
 
                     If (AppContext.ActiveDocument.GetDocument().SheetData.NumDatasheetWindows > 0) Then
                         bln = True
-                        CellWriter.DatasheetDisplayed(bln)
+                        CellWriter.SetDatasheetVisible(bln)
 
                         FormulaParser2.ShowSpread(True)
                     End If
@@ -152,7 +152,7 @@ Partial Friend NotInheritable Class ImportForm
                     FileIsOpen = 0
 
                     bln = True
-                    CellWriter.DatasheetDisplayed(bln)
+                    CellWriter.SetDatasheetVisible(bln)
 
                     ' The second pass runs after the file is closed and the datasheet is shown. It
                     ' reuses the records kept in VarInfoArray instead of reading the file again.
