@@ -323,7 +323,7 @@ Partial Module BoxPlotRendering
         Dim fill As ScatterPlots.FillFormatStructure = PlotShapeDrawer.ExtractFillGroup(group, fills)
         fill.Fill.Bounds = bounds
         Dim brush As Brush = Nothing
-        PlotWriter2.SetBgFillBrush(AxisUtil.TransparencyToAlpha(fill.Transparency), 1, fill.Fill, brush)
+        PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(fill.Transparency), 1, fill.Fill, brush)
         Return brush
     End Function
 

@@ -248,7 +248,7 @@ Module PieChartRenderer
             Fill.Fill.Bounds.X = x1
             Fill.Fill.Bounds.Y = y1
 
-            PlotWriter2.SetBgFillBrush(AxisUtil.TransparencyToAlpha(Fill.Transparency), 1, Fill.Fill, Br)
+            PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(Fill.Transparency), 1, Fill.Fill, Br)
 
             Graph.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
 
@@ -292,7 +292,7 @@ Module PieChartRenderer
                 Border.Fill.Bounds.Y = y1
             End If
 
-            PlotWriter2.SetBgFillBrush(AxisUtil.TransparencyToAlpha(Border.Transparency), 1, Border.Fill, Br)
+            PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(Border.Transparency), 1, Border.Fill, Br)
 
             Dim Pn As New Pen(Br, CSng(Border.Style.Width))
 
@@ -1310,12 +1310,12 @@ Module PieChartRenderer
                     End If
                 End If
                 Dim Br As Brush = Nothing
-                PlotWriter2.SetBgFillBrush(AxisUtil.TransparencyToAlpha(Slice.FillTransparency), iDraw, Fill, Br)
+                PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(Slice.FillTransparency), iDraw, Fill, Br)
                 Graph.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
                 Dim f As RectangleF = New RectangleF(x1, y1, NewW, NewW)
                 Graph.FillEllipse(Br, f)
                 If Slice.BorderWidth > 0 Then
-                    PlotWriter2.SetBgFillBrush(AxisUtil.TransparencyToAlpha(Slice.BorderColorTransparency), iDraw, Border, Br)
+                    PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(Slice.BorderColorTransparency), iDraw, Border, Br)
                     Using Pn As New Pen(Br, Slice.BorderWidth)
                         Graph.DrawEllipse(Pn, f)
                     End Using
@@ -1369,7 +1369,7 @@ Module PieChartRenderer
 
                 Dim Br As Brush = Nothing
 
-                PlotWriter2.SetBgFillBrush(AxisUtil.TransparencyToAlpha(Slice.FillTransparency), iDraw, Fill, Br)
+                PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(Slice.FillTransparency), iDraw, Fill, Br)
                 Graph.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
                 Dim Path() As PointF = Nothing
 
@@ -1379,7 +1379,7 @@ Module PieChartRenderer
 
                 If Slice.BorderWidth > 0 Then
 
-                    PlotWriter2.SetBgFillBrush(AxisUtil.TransparencyToAlpha(Slice.BorderColorTransparency), iDraw, Border, Br)
+                    PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(Slice.BorderColorTransparency), iDraw, Border, Br)
                     Using Pn As New Pen(Br, Slice.BorderWidth)
                         Graph.DrawPolygon(Pn, Path)
                     End Using
@@ -1435,7 +1435,7 @@ Module PieChartRenderer
 
                 Dim Br As Brush = Nothing
 
-                PlotWriter2.SetBgFillBrush(AxisUtil.TransparencyToAlpha(Slice.FillTransparency), 1, Fill, Br)
+                PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(Slice.FillTransparency), 1, Fill, Br)
 
                 Graph.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
 
@@ -1449,7 +1449,7 @@ Module PieChartRenderer
                 Graph.FillPie(Br, XX, YY, NewDia, NewDia, StartAngle, WidthAngle)
 
                 If Slice.BorderWidth > 0.0 Then
-                    PlotWriter2.SetBgFillBrush(AxisUtil.TransparencyToAlpha(Slice.BorderColorTransparency), 1, Border, Br)
+                    PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(Slice.BorderColorTransparency), 1, Border, Br)
                     Using Pn As New Pen(Br, Slice.BorderWidth)
                         Graph.DrawPie(Pn, XX, YY, NewDia, NewDia, StartAngle, WidthAngle)
                     End Using

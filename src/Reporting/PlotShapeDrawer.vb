@@ -64,7 +64,7 @@ Module PlotShapeDrawer
         Dim fill As ScatterPlots.FillStructure = fills.Group(0).Fill
         fill.Bounds = bounds
         Dim brush As Brush = Nothing
-        PlotWriter2.SetBgFillBrush(AxisUtil.TransparencyToAlpha(transparency), 1, fill, brush)
+        PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(transparency), 1, fill, brush)
         Using brush
             g.FillRectangle(brush, bounds)
         End Using
@@ -109,7 +109,7 @@ Module PlotShapeDrawer
         If bounds.Height <= 0 Then bounds.Height = 1
         fill.Bounds = bounds
         Dim brush As Brush = Nothing
-        PlotWriter2.SetBgFillBrush(AxisUtil.TransparencyToAlpha(line.Transparency), 1, fill, brush)
+        PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(line.Transparency), 1, fill, brush)
         Dim pen As New Pen(brush, Math.Max(line.Style.Width, 1))
         brush.Dispose()
         PlotWriter2.SetLineStyle(line.Style.Pattern.PatternChoice, pen)
@@ -247,7 +247,7 @@ Module PlotShapeDrawer
         fill.Bounds = New RectangleF(x - radius, y - radius, 2 * radius, 2 * radius)
         Using path As GraphicsPath = SymbolPath(symbol.Shape.Value, x, y, radius)
             Dim brush As Brush = Nothing
-            PlotWriter2.SetBgFillBrush(AxisUtil.TransparencyToAlpha(symbol.FillTransparency), 0, fill, brush)
+            PlotWriter2.SetFillBrush(AxisUtil.TransparencyToAlpha(symbol.FillTransparency), 0, fill, brush)
             Using brush
                 g.FillPath(brush, path)
             End Using

@@ -539,7 +539,7 @@ Module PlotWriter2
     ''' GradientType Center, from the centre (CenterX, CenterY percent of Bounds when CenterFlag is
     ''' set) out to an ellipse (drawMode 0) or the rectangle (1).
     ''' </summary>
-    Sub SetBgFillBrush(ByVal alpha As Integer, ByVal drawMode As Integer, ByVal fill As ScatterPlots.FillStructure, ByRef brush As Brush)
+    Sub SetFillBrush(ByVal alpha As Integer, ByVal drawMode As Integer, ByVal fill As ScatterPlots.FillStructure, ByRef brush As Brush)
         Dim color1 As Color = Color.FromArgb(alpha, Color.FromArgb(fill.Color))
         Dim color2 As Color = Color.FromArgb(alpha, Color.FromArgb(fill.Color2))
         Dim bounds As RectangleF = fill.Bounds
@@ -564,10 +564,6 @@ Module PlotWriter2
             Case Else
                 brush = New SolidBrush(color1)
         End Select
-    End Sub
-
-    Sub SetFillBrush(ByVal alpha As Integer, ByVal drawMode As Integer, ByVal fill As ScatterPlots.FillStructure, ByRef brush As Brush)
-        SetBgFillBrush(alpha, drawMode, fill, brush)
     End Sub
 
     ''' <summary>The dash pattern of a line: 0 solid, 1 dash, 2 dot, 3 dash dot, 4 dash dot dot.</summary>
