@@ -136,7 +136,7 @@ Partial Friend NotInheritable Class ImportForm
     End If
 
   End Sub
-  Private Sub HandleEditorPaint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles LogoPicture.Paint
+  Private Sub HandleLineNumbersPaint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles LogoPicture.Paint
     Me.DrawLineNumbers(e.Graphics)
   End Sub
   Private Sub DrawLineNumbers(ByRef Graphics As System.Drawing.Graphics)
