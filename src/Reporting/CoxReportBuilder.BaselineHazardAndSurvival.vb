@@ -82,13 +82,13 @@ Partial Friend NotInheritable Class CoxReportBuilder
             _hazard = Math.Exp(-_hazard)
             _cellValues(7) = ValueFormatter.FormatValue(_hazard, _labels(7))
 
-            ReportPrinter.WriteRow(_cellValues(1), _columnGap _
-                                 , _cellValues(2), _columnGap _
-                                 , _cellValues(3), _columnGap _
-                                 , _cellValues(4), _columnGap _
-                                 , _cellValues(5), _columnGap _
-                                 , _cellValues(6), _columnGap _
-                                 , _cellValues(7), _columnGap _
+            ReportPrinter.WriteRow(_cellValues(1), _numberFormat _
+                                 , _cellValues(2), _numberFormat _
+                                 , _cellValues(3), _numberFormat _
+                                 , _cellValues(4), _numberFormat _
+                                 , _cellValues(5), _numberFormat _
+                                 , _cellValues(6), _numberFormat _
+                                 , _cellValues(7), _numberFormat _
                                  , _document)
 
             ' Resetting the count here makes the next row start a new page with headings.
@@ -183,11 +183,11 @@ Partial Friend NotInheritable Class CoxReportBuilder
                         _cellValues(5) = ValueFormatter.FormatValue(1 - .Alpha, _labels(5))
                     End If
 
-                    ReportPrinter.WriteRow(_cellValues(1), _columnGap _
-                                       , _cellValues(2), _columnGap _
-                                       , _cellValues(3), _columnGap _
-                                       , _cellValues(4), _columnGap _
-                                       , _cellValues(5), _columnGap _
+                    ReportPrinter.WriteRow(_cellValues(1), _numberFormat _
+                                       , _cellValues(2), _numberFormat _
+                                       , _cellValues(3), _numberFormat _
+                                       , _cellValues(4), _numberFormat _
+                                       , _cellValues(5), _numberFormat _
                                        , _document)
 
                     ' Resetting the count makes the next printed row rewrite the headings.

@@ -107,7 +107,7 @@ Namespace Reporting
 
                         End If
 
-                        Call ReportPrinter.WriteRow(_cellValues(1), _columnGap, _cellValues(2), 0, _cellValues(3), 0, _cellValues(4), _columnGap, _cellValues(5), _columnGap, _cellValues(6), _columnGap, _cellValues(7), _columnGap, _cellValues(8), _columnGap, _document)
+                        Call ReportPrinter.WriteRow(_cellValues(1), _numberFormat, _cellValues(2), 0, _cellValues(3), 0, _cellValues(4), _numberFormat, _cellValues(5), _numberFormat, _cellValues(6), _numberFormat, _cellValues(7), _numberFormat, _cellValues(8), _numberFormat, _document)
                         _lineCount = _lineCount + 1
                         ' Resetting _lineCount makes the next printed row rewrite the title, notes
                         ' and both heading rows first.

@@ -41,16 +41,16 @@ Namespace Reporting
 					_adjustedValue = 0
 					_cellValues(2) = _currentIndex
 				Else
-					_cellValues(2) = _poissonSummaries(_currentIndex).NumXs
-					_cellValues(3) = ValueFormatter.FormatValue(_poissonSummaries(_currentIndex).LogLike, _labels(6))
+					_cellValues(2) = _stepwiseSummaries(_currentIndex).NumXs
+					_cellValues(3) = ValueFormatter.FormatValue(_stepwiseSummaries(_currentIndex).LogLike, _labels(6))
 					' A model whose log likelihood does not exceed the null model's reports 0, so
 					' the value is never negative.
-					If _analysis.LogLike0 < _poissonSummaries(_currentIndex).LogLike Then
+					If _analysis.LogLike0 < _stepwiseSummaries(_currentIndex).LogLike Then
 						' Pseudo R-squared is 1 - exp((2 / (NumDeaths + NumCensored)) *
 						' (LogLike0 - LogLike)). For example, with 100 deaths and censored rows, a
 						' null log likelihood of -60 and a model log likelihood of -50, it is 1 -
 						' exp(-0.2), about 0.181.
-						_adjustedValue = 1 - Exp((2 / (_analysis.NumDeaths + _analysis.NumCensored)) * (_analysis.LogLike0 - _poissonSummaries(_currentIndex).LogLike))
+						_adjustedValue = 1 - Exp((2 / (_analysis.NumDeaths + _analysis.NumCensored)) * (_analysis.LogLike0 - _stepwiseSummaries(_currentIndex).LogLike))
 					Else
 						_adjustedValue = 0
 					End If
@@ -61,7 +61,7 @@ Namespace Reporting
 				_cellValues(5) = ValueFormatter.FormatValue(_adjustedValue - _previousValue, _labels(13))
 				_previousValue = _adjustedValue
 
-				ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), _columnGap, _cellValues(3), _columnGap, _cellValues(4), _columnGap, _cellValues(5), _columnGap, _document)
+				ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), _numberFormat, _cellValues(3), _numberFormat, _cellValues(4), _numberFormat, _cellValues(5), _numberFormat, _document)
 
 				' Resetting _lineCount makes the next row reprint the title block and column
 				' headers.

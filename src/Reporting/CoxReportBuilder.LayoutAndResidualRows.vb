@@ -164,11 +164,11 @@ NextVariable:
                                 ' input carries it, the product is not formed and the marker is
                                 ' written in its place.
                                 If (.H0 <> -1.7E+308) And (.ExpXB <> -1.7E+308) Then
-                                    _scratchValue = .H0 * .ExpXB
+                                    _sheetValue = .H0 * .ExpXB
                                 Else
-                                    _scratchValue = -1.7E+308
+                                    _sheetValue = -1.7E+308
                                 End If
-                                CellWriter.WriteNumber(_scratchValue, _rowIndex2, _
+                                CellWriter.WriteNumber(_sheetValue, _rowIndex2, _
                                                        _analysis.Schedule.SV(_currentIndex).FCol)
                             Case 7     'S0
                                 CellWriter.WriteNumber(.S0, _rowIndex2, _
@@ -178,19 +178,19 @@ NextVariable:
                                 ' ExpXB = 2 give exp(-1) ≈ 0.368. A missing input yields the
                                 ' marker instead.
                                 If ((.H0 <> -1.7E+308) And (.ExpXB <> -1.7E+308)) Then
-                                    _scratchValue = -.H0 * .ExpXB
+                                    _sheetValue = -.H0 * .ExpXB
                                     ' Only exponents below 690 are passed to Math.Exp, which keeps
                                     ' the result inside the Double range. Larger exponents are
                                     ' written as the missing marker.
-                                    If _scratchValue < 690 Then
-                                        _scratchValue = Math.Exp(_scratchValue)
+                                    If _sheetValue < 690 Then
+                                        _sheetValue = Math.Exp(_sheetValue)
                                     Else
-                                        _scratchValue = -1.7E+308
+                                        _sheetValue = -1.7E+308
                                     End If
                                 Else
-                                    _scratchValue = -1.7E+308
+                                    _sheetValue = -1.7E+308
                                 End If
-                                CellWriter.WriteNumber(_scratchValue, _rowIndex2, _
+                                CellWriter.WriteNumber(_sheetValue, _rowIndex2, _
                                                        _analysis.Schedule.SV(_currentIndex).FCol)
                             Case 9
                                 CellWriter.WriteNumber(.ResidC, _rowIndex2, _

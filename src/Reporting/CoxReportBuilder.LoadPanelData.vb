@@ -117,13 +117,13 @@ Namespace Reporting
                     _analysis.ReportStart = 0
             End Select
 
-            ' Only a cell value of exactly 1 gives a gap of 0; every other value gives 2. The gap
+            ' Only a cell value of exactly 1 gives a format of 0; every other value gives 2. The format
             ' also picks the placeholder text for unset labels below.
-            _columnGap = _chartSeries(15).pDataValue(0)
-            If _columnGap = 1 Then
-                _columnGap = 0
+            _numberFormat = _chartSeries(15).pDataValue(0)
+            If _numberFormat = 1 Then
+                _numberFormat = 0
             Else
-                _columnGap = 2
+                _numberFormat = 2
             End If
 
             _labelCount = 13
@@ -135,16 +135,16 @@ Namespace Reporting
             For _currentIndex = 1 To _labelCount
                 _catIndex = Val(Mid(StringTable.GetString(958384), 1 + (_currentIndex - 1) * 3, 3))
                 If _catIndex > 0 Then
-                    _covariateCount = _chartSeries(_catIndex).pDataValue(0)
-                    Select Case _covariateCount
+                    _decimalsChoice = _chartSeries(_catIndex).pDataValue(0)
+                    Select Case _decimalsChoice
                         Case 0
-                            If _columnGap = 2 Then
+                            If _numberFormat = 2 Then
                                 _labels(_currentIndex) = StringTable.GetString(180486)
                             Else
                                 _labels(_currentIndex) = StringTable.GetString(949498)
                             End If
                         Case Else
-                            _labels(_currentIndex) = IndexHelper.GetDecimalFormat(_covariateCount - 1, 20, True)
+                            _labels(_currentIndex) = IndexHelper.GetDecimalFormat(_decimalsChoice - 1, 20, True)
                     End Select
                 End If
             Next

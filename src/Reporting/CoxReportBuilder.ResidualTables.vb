@@ -94,7 +94,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
             ' ----------------------------------------------
             ' Detail Line
             ' ----------------------------------------------
-            ReportPrinter.WriteRow(_cellValues(1), _columnGap, _cellValues(2), 0, _cellValues(3), 0, _cellValues(4), _columnGap, _cellValues(5), _columnGap, _cellValues(6), _columnGap, _document)
+            ReportPrinter.WriteRow(_cellValues(1), _numberFormat, _cellValues(2), 0, _cellValues(3), 0, _cellValues(4), _numberFormat, _cellValues(5), _numberFormat, _cellValues(6), _numberFormat, _document)
 
 
             ' _lineCount stays 0 only for the first row, so the heading block is written once.
@@ -189,7 +189,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
            ' ----------------------------------------------
            ' Detail Line
            ' ----------------------------------------------
-           ReportPrinter.WriteRow(_cellValues(1), _columnGap, _cellValues(2), 0, _cellValues(3), 0, _cellValues(4), _columnGap, _cellValues(5), _columnGap, _cellValues(6), _columnGap, _cellValues(7), _columnGap, _cellValues(8), _columnGap, _document)
+           ReportPrinter.WriteRow(_cellValues(1), _numberFormat, _cellValues(2), 0, _cellValues(3), 0, _cellValues(4), _numberFormat, _cellValues(5), _numberFormat, _cellValues(6), _numberFormat, _cellValues(7), _numberFormat, _cellValues(8), _numberFormat, _document)
 
             _lineCount = _lineCount + 1
             If (ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit) Then _lineCount = 0

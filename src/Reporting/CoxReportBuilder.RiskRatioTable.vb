@@ -108,11 +108,11 @@ Partial Friend NotInheritable Class CoxReportBuilder
         If Len(_cellValues(1)) > _analysis.MaxLabelLength Then 'Print longer strings
 
             Call ReportPrinter.WriteCells(_cellValues(1), 0, _document)
-            Call ReportPrinter.WriteRow("", 0, _cellValues(2), _columnGap, _cellValues(3), _columnGap, _cellValues(4), _columnGap, _cellValues(5), _columnGap, _cellValues(6), _columnGap, _cellValues(7), _columnGap, _document)
+            Call ReportPrinter.WriteRow("", 0, _cellValues(2), _numberFormat, _cellValues(3), _numberFormat, _cellValues(4), _numberFormat, _cellValues(5), _numberFormat, _cellValues(6), _numberFormat, _cellValues(7), _numberFormat, _document)
 
         Else
 
-            Call ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), _columnGap, _cellValues(3), _columnGap, _cellValues(4), _columnGap, _cellValues(5), _columnGap, _cellValues(6), _columnGap, _cellValues(7), _columnGap, _document)
+            Call ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), _numberFormat, _cellValues(3), _numberFormat, _cellValues(4), _numberFormat, _cellValues(5), _numberFormat, _cellValues(6), _numberFormat, _cellValues(7), _numberFormat, _document)
 
         End If
 

@@ -55,12 +55,12 @@ Namespace Reporting
                 For _currentIndex = 1 To _analysis.DataSet.NumXs : _analysis.TermIn(_currentIndex) = 1 : Next
             Else
                 ReDim _analysis.TermIn(_analysis.DataSet.NumTerms)
-                ' The cap keeps the step loop and _poissonSummaries within the number of terms.
+                ' The cap keeps the step loop and _stepwiseSummaries within the number of terms.
                 If _analysis.MaxTerms > _analysis.DataSet.NumTerms Then _analysis.MaxTerms = _analysis.DataSet.NumTerms
                 _logCapacity = 100
                 _logRowCount = 0
-                ReDim _poissonDetails(_logCapacity)
-                ReDim _poissonSummaries(_analysis.MaxTerms + 1)
+                ReDim _stepwiseDetails(_logCapacity)
+                ReDim _stepwiseSummaries(_analysis.MaxTerms + 1)
                 _secondaryCoxModel = CType(_model.Clone, Cox.CoxModelType)
                 ' The value is near -Double.MaxValue, so the first fit always beats it.
                 _logLikelihood = -1.7E+308
@@ -88,14 +88,14 @@ Namespace Reporting
                             ' Only the first fit logs the null-model row, as action 0.
                             If _logRowCount = 0 Then
                                 _logRowCount = 1
-                                _poissonDetails(_logRowCount).Action = 0 : _poissonDetails(_logRowCount).Varin = 0 : _poissonDetails(_logRowCount).LogLike = _secondaryCoxModel.LogLike0 : _poissonDetails(_logRowCount).MX = 0 : _poissonDetails(_logRowCount).NumTerms = 0
-                                _poissonSummaries(1).LogLike = _secondaryCoxModel.LogLike0 : _poissonSummaries(1).NumTerms = 0 : _poissonSummaries(1).NumXs = 0
+                                _stepwiseDetails(_logRowCount).Action = 0 : _stepwiseDetails(_logRowCount).Varin = 0 : _stepwiseDetails(_logRowCount).LogLike = _secondaryCoxModel.LogLike0 : _stepwiseDetails(_logRowCount).MX = 0 : _stepwiseDetails(_logRowCount).NumTerms = 0
+                                _stepwiseSummaries(1).LogLike = _secondaryCoxModel.LogLike0 : _stepwiseSummaries(1).NumTerms = 0 : _stepwiseSummaries(1).NumXs = 0
                             End If
                             ' _logLikelihood is not reset per step, so a term is added only if it
                             ' beats every earlier model.
                             If _logLikelihood < _secondaryCoxModel.LogLike Then
                                 _logLikelihood = _secondaryCoxModel.LogLike : _bestTerm = _termIndex
-                                _poissonSummaries(_stepIndex).LogLike = _secondaryCoxModel.LogLike : _poissonSummaries(_stepIndex).NumTerms = _stepIndex : _poissonSummaries(_stepIndex).NumXs = _secondaryCoxModel.NumActiveXs : _referenceCoxModel = CType(_secondaryCoxModel.Clone, Cox.CoxModelType)
+                                _stepwiseSummaries(_stepIndex).LogLike = _secondaryCoxModel.LogLike : _stepwiseSummaries(_stepIndex).NumTerms = _stepIndex : _stepwiseSummaries(_stepIndex).NumXs = _secondaryCoxModel.NumActiveXs : _referenceCoxModel = CType(_secondaryCoxModel.Clone, Cox.CoxModelType)
                             End If
                         End If
                     Next
@@ -108,9 +108,9 @@ Namespace Reporting
                         _logRowCount += 1
                         ' The log grows by 50 rows, and Preserve keeps the steps already logged.
                         If _logRowCount > _logCapacity Then
-                            _logCapacity += 50 : ReDim Preserve _poissonDetails(_logCapacity)
+                            _logCapacity += 50 : ReDim Preserve _stepwiseDetails(_logCapacity)
                         End If
-                        _poissonDetails(_logRowCount).Action = 1 : _poissonDetails(_logRowCount).Varin = _bestTerm : _poissonDetails(_logRowCount).LogLike = _logLikelihood : _poissonDetails(_logRowCount).MX = _referenceCoxModel.NumActiveXs : _poissonDetails(_logRowCount).NumTerms = _stepIndex : _rowCount2 = _bestTerm : _analysis.TermIn(_bestTerm) = 1 : _secondaryCoxModel = CType(_referenceCoxModel.Clone, Cox.CoxModelType)
+                        _stepwiseDetails(_logRowCount).Action = 1 : _stepwiseDetails(_logRowCount).Varin = _bestTerm : _stepwiseDetails(_logRowCount).LogLike = _logLikelihood : _stepwiseDetails(_logRowCount).MX = _referenceCoxModel.NumActiveXs : _stepwiseDetails(_logRowCount).NumTerms = _stepIndex : _rowCount2 = _bestTerm : _analysis.TermIn(_bestTerm) = 1 : _secondaryCoxModel = CType(_referenceCoxModel.Clone, Cox.CoxModelType)
                         ' Method 2 also tries swaps once more than one X is active.
                         If _secondaryCoxModel.NumActiveXs > 1 And _analysis.SelectionMethod = 2 Then
                             ' Each accepted swap strictly raises _logLikelihood. No term set can
@@ -126,12 +126,12 @@ Namespace Reporting
                                             If LogLinearModelHelpers.IsTermReadyToAdd(_addedTerm, _analysis.ModelHierarchy, _analysis.DataSet, _analysis.TermIn) = 1 And _addedTerm <> _removedTerm Then
                                                 _analysis.TermIn(_addedTerm) = 1 : LogLinearModelHelpers.CollectDfVariables(_analysis.DataSet, _secondaryCoxModel.XDNum, _analysis.TermIn, _includedXCount) : _secondaryCoxModel.NumActiveXs = _includedXCount : CoxRegressionMethods.FitModel(_analysis, _secondaryCoxModel, _records, _panel)
                                                 If _logLikelihood < _secondaryCoxModel.LogLike Then
-                                                    _referenceCoxModel = CType(_secondaryCoxModel.Clone, Cox.CoxModelType) : _logLikelihood = _secondaryCoxModel.LogLike : _replacementTerm = _addedTerm : _swapMade = 1 : _poissonSummaries(_stepIndex).LogLike = _secondaryCoxModel.LogLike : _poissonSummaries(_stepIndex).NumTerms = _stepIndex : _poissonSummaries(_stepIndex).NumXs = _secondaryCoxModel.NumActiveXs
+                                                    _referenceCoxModel = CType(_secondaryCoxModel.Clone, Cox.CoxModelType) : _logLikelihood = _secondaryCoxModel.LogLike : _replacementTerm = _addedTerm : _swapMade = 1 : _stepwiseSummaries(_stepIndex).LogLike = _secondaryCoxModel.LogLike : _stepwiseSummaries(_stepIndex).NumTerms = _stepIndex : _stepwiseSummaries(_stepIndex).NumXs = _secondaryCoxModel.NumActiveXs
                                                     _logRowCount += 1
                                                     If _logRowCount > _logCapacity Then
-                                                        _logCapacity += 50 : ReDim Preserve _poissonDetails(_logCapacity)
+                                                        _logCapacity += 50 : ReDim Preserve _stepwiseDetails(_logCapacity)
                                                     End If
-                                                    _poissonDetails(_logRowCount).Action = 2 : _poissonDetails(_logRowCount).Varin = _addedTerm : _poissonDetails(_logRowCount).VarOut = _removedTerm : _poissonDetails(_logRowCount).LogLike = _secondaryCoxModel.LogLike : _poissonDetails(_logRowCount).MX = _secondaryCoxModel.NumActiveXs : _poissonDetails(_logRowCount).NumTerms = _stepIndex
+                                                    _stepwiseDetails(_logRowCount).Action = 2 : _stepwiseDetails(_logRowCount).Varin = _addedTerm : _stepwiseDetails(_logRowCount).VarOut = _removedTerm : _stepwiseDetails(_logRowCount).LogLike = _secondaryCoxModel.LogLike : _stepwiseDetails(_logRowCount).MX = _secondaryCoxModel.NumActiveXs : _stepwiseDetails(_logRowCount).NumTerms = _stepIndex
                                                     ' The first improving swap is kept, not the best
                                                     ' one.
                                                     Exit For

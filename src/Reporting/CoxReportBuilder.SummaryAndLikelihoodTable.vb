@@ -57,11 +57,11 @@ Partial Friend NotInheritable Class CoxReportBuilder
         ReportPrinter.WriteCells(StringTable.GetString(959022), 0, _analysis.StrataCount, 0, StringTable.GetString(959063), 0, _analysis.NumDeaths + _analysis.NumCensored, 0, _document)
         ReportPrinter.WriteCells(StringTable.GetString(959104), 0, _analysis.IndependentCount, 0, StringTable.GetString(959127), 0, _model.NumActiveXs, 0, _document)
         ReportPrinter.WriteCells(StringTable.GetString(959166), 0, _analysis.MaxIterations, 0, StringTable.GetString(809744), 0, _model.Iterations, 0, _document)
-        ReportPrinter.WriteCells(StringTable.GetString(950035), 0, _analysis.MaxStepHalvings, 0, StringTable.GetString(959193), 0, _analysis.IterationLimit, _columnGap, _document)
+        ReportPrinter.WriteCells(StringTable.GetString(950035), 0, _analysis.MaxStepHalvings, 0, StringTable.GetString(959193), 0, _analysis.IterationLimit, _numberFormat, _document)
 
-        ReportPrinter.WriteCells(StringTable.GetString(959230), 0, _analysis.ConvergenceZero, 0, StringTable.GetString(950324), 0, _analysis.StepHalvings, _columnGap, _document)
+        ReportPrinter.WriteCells(StringTable.GetString(959230), 0, _analysis.ConvergenceZero, 0, StringTable.GetString(950324), 0, _analysis.StepHalvings, _numberFormat, _document)
 
-        ReportPrinter.WriteCells(StringTable.GetString(959267), 0, _analysis.ConvergenceCriterion, 0, StringTable.GetString(950420), 0, _model.Convergence, _columnGap, _document)
+        ReportPrinter.WriteCells(StringTable.GetString(959267), 0, _analysis.ConvergenceCriterion, 0, StringTable.GetString(950420), 0, _model.Convergence, _numberFormat, _document)
 
         ' The first caption is chosen once the iteration count has reached IterationLimit, and the
         ' second otherwise.
@@ -70,7 +70,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
         Else
             _caption = StringTable.GetString(950532)
         End If
-        ReportPrinter.WriteCells(StringTable.GetString(959300), 0, ValueFormatter.FormatValue(_analysis.LogLike, _labels(6)), _columnGap, StringTable.GetString(959341), 0, _caption, 0, _document)
+        ReportPrinter.WriteCells(StringTable.GetString(959300), 0, ValueFormatter.FormatValue(_analysis.LogLike, _labels(6)), _numberFormat, StringTable.GetString(959341), 0, _caption, 0, _document)
 
         Call ReportPrinter.WriteBlankLine(_document)
 
@@ -146,9 +146,9 @@ Partial Friend NotInheritable Class CoxReportBuilder
             ' next line under a blank first cell. _lineCount still counts this as one row.
             If Len(_cellValues(1)) > _analysis.MaxLabelLength Then
                 ReportPrinter.WriteCells(_cellValues(1), 0, _document)
-                ReportPrinter.WriteRow("", 0, _cellValues(2), 0, _cellValues(3), _columnGap, _cellValues(4), _columnGap, _cellValues(5), _columnGap, _cellValues(6), _columnGap, _document)
+                ReportPrinter.WriteRow("", 0, _cellValues(2), 0, _cellValues(3), _numberFormat, _cellValues(4), _numberFormat, _cellValues(5), _numberFormat, _cellValues(6), _numberFormat, _document)
             Else
-                ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), _columnGap, _cellValues(3), _columnGap, _cellValues(4), _columnGap, _cellValues(5), _columnGap, _cellValues(6), _columnGap, _document)
+                ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), _numberFormat, _cellValues(3), _numberFormat, _cellValues(4), _numberFormat, _cellValues(5), _numberFormat, _cellValues(6), _numberFormat, _document)
             End If
             ' Resetting the count makes the next pass reprint the headings. The reset is skipped
             ' from the last term onward, so the closing full-model row never starts a page by

@@ -73,9 +73,9 @@ Partial Friend NotInheritable Class CoxReportBuilder
 			' next line with an empty first cell.
 			If Len(_cellValues(1)) > _analysis.MaxNameLength Then
 				ReportPrinter.WriteCells((_cellValues(1)), 0, _document)
-                ReportPrinter.WriteRow("", 0, (_cellValues(2)), 0, (_cellValues(3)), _columnGap, (_cellValues(4)), _columnGap, (_cellValues(5)), _columnGap, (_cellValues(6)), _columnGap, _document)
+                ReportPrinter.WriteRow("", 0, (_cellValues(2)), 0, (_cellValues(3)), _numberFormat, (_cellValues(4)), _numberFormat, (_cellValues(5)), _numberFormat, (_cellValues(6)), _numberFormat, _document)
 			Else
-				ReportPrinter.WriteRow((_cellValues(1)), 0, (_cellValues(2)), _columnGap, (_cellValues(3)), _columnGap, (_cellValues(4)), _columnGap, (_cellValues(5)), _columnGap, (_cellValues(6)), _columnGap, _document)
+				ReportPrinter.WriteRow((_cellValues(1)), 0, (_cellValues(2)), _numberFormat, (_cellValues(3)), _numberFormat, (_cellValues(4)), _numberFormat, (_cellValues(5)), _numberFormat, (_cellValues(6)), _numberFormat, _document)
 			End If
 			
 			' Headings are reprinted only while at least two rows remain, so the last two rows
@@ -116,18 +116,18 @@ Partial Friend NotInheritable Class CoxReportBuilder
             ' Step 1 always gets its own label, whatever its Action.
             If (_currentIndex = 1) Then
                 _cellValues(2) = StringTable.GetString(570593)
-            ElseIf _poissonDetails(_currentIndex).Action = 1 Then
+            ElseIf _stepwiseDetails(_currentIndex).Action = 1 Then
                 _cellValues(2) = StringTable.GetString(521946)
             Else
                 _cellValues(2) = StringTable.GetString(951267)
             End If
-			_cellValues(3) = _poissonDetails(_currentIndex).NumTerms
-            _cellValues(4) = _poissonDetails(_currentIndex).MX
+			_cellValues(3) = _stepwiseDetails(_currentIndex).NumTerms
+            _cellValues(4) = _stepwiseDetails(_currentIndex).MX
 
-            _cellValues(5) = ValueFormatter.FormatValue(_poissonDetails(_currentIndex).LogLike, _labels(6))
+            _cellValues(5) = ValueFormatter.FormatValue(_stepwiseDetails(_currentIndex).LogLike, _labels(6))
 
-            If (_analysis.LogLike < _poissonDetails(_currentIndex).LogLike) Then
-                _adjustedValue = 1 - Math.Exp(2 / (_analysis.NumDeaths + _analysis.NumCensored) * (_analysis.LogLike - _poissonDetails(_currentIndex).LogLike))
+            If (_analysis.LogLike < _stepwiseDetails(_currentIndex).LogLike) Then
+                _adjustedValue = 1 - Math.Exp(2 / (_analysis.NumDeaths + _analysis.NumCensored) * (_analysis.LogLike - _stepwiseDetails(_currentIndex).LogLike))
             Else
                 _adjustedValue = 0
             End If
@@ -135,21 +135,21 @@ Partial Friend NotInheritable Class CoxReportBuilder
 			_cellValues(6) = ValueFormatter.FormatValue(_adjustedValue, _labels(13))
 			
             ' A Varin of 0 means no term entered on this step, so the cell is left empty.
-            If _poissonDetails(_currentIndex).Varin > 0 Then
-                _cellValues(7) = _analysis.DataSet.Terms(_poissonDetails(_currentIndex).Varin).NameCase
+            If _stepwiseDetails(_currentIndex).Varin > 0 Then
+                _cellValues(7) = _analysis.DataSet.Terms(_stepwiseDetails(_currentIndex).Varin).NameCase
             End If
 
             ' A removed term is named only when Action is not 1.
-            If _poissonDetails(_currentIndex).Action <> 1 Then
-                If _poissonDetails(_currentIndex).VarOut > 0 Then
-                    _cellValues(8) = _analysis.DataSet.Terms(_poissonDetails(_currentIndex).VarOut).NameCase
+            If _stepwiseDetails(_currentIndex).Action <> 1 Then
+                If _stepwiseDetails(_currentIndex).VarOut > 0 Then
+                    _cellValues(8) = _analysis.DataSet.Terms(_stepwiseDetails(_currentIndex).VarOut).NameCase
                 End If
             End If
 
             ReportPrinter.WriteRow((_cellValues(1)), 0, (_cellValues(2)), 0, _
-                       (_cellValues(3)), _columnGap, _
-                       (_cellValues(4)), _columnGap, (_cellValues(5)), 0, _
-                       (_cellValues(6)), _columnGap, (_cellValues(7)), 0, _
+                       (_cellValues(3)), _numberFormat, _
+                       (_cellValues(4)), _numberFormat, (_cellValues(5)), 0, _
+                       (_cellValues(6)), _numberFormat, (_cellValues(7)), 0, _
                        (_cellValues(8)), 0, _document)
 			
             ' Unlike the term table, this resets on every full page and on the last step, and each

@@ -73,10 +73,10 @@ Partial Friend NotInheritable Class CoxReportBuilder
                 ' adjustment 100 and 4 predictors give 4 / 100 = 0.04.
                 _adjustedValue = _chiSquare2 / (_adjustment - _model.NumActiveXs + _chiSquare2)
 
-                _stepSize = 1 - NormalDistribution.ChiSquareCdf(_residualVariance * _residualVariance, 1)
+                _waldPValue = 1 - NormalDistribution.ChiSquareCdf(_residualVariance * _residualVariance, 1)
                 _cellValues(6) = ValueFormatter.FormatValue(_residualVariance, _labels(3))
 
-                _cellValues(7) = ValueFormatter.FormatValue(_stepSize, _labels(5))
+                _cellValues(7) = ValueFormatter.FormatValue(_waldPValue, _labels(5))
                 _cellValues(8) = ValueFormatter.FormatValue(_adjustedValue, _labels(13))
 
             End If
@@ -84,9 +84,9 @@ Partial Friend NotInheritable Class CoxReportBuilder
             ' with an empty first cell.
             If Len(_cellValues(1)) > _analysis.NumCharPerCol Then
                 ReportPrinter.WriteCells(_cellValues(1), 0, _document)
-                ReportPrinter.WriteRow("", 0, _cellValues(2), _columnGap, _cellValues(3), _columnGap, _cellValues(4), _columnGap, _cellValues(5), _columnGap, _cellValues(6), _columnGap, _cellValues(7), _columnGap, _cellValues(8), _columnGap, _document)
+                ReportPrinter.WriteRow("", 0, _cellValues(2), _numberFormat, _cellValues(3), _numberFormat, _cellValues(4), _numberFormat, _cellValues(5), _numberFormat, _cellValues(6), _numberFormat, _cellValues(7), _numberFormat, _cellValues(8), _numberFormat, _document)
             Else
-                ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), _columnGap, _cellValues(3), _columnGap, _cellValues(4), _columnGap, _cellValues(5), _columnGap, _cellValues(6), _columnGap, _cellValues(7), _columnGap, _cellValues(8), _columnGap, _document)
+                ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), _numberFormat, _cellValues(3), _numberFormat, _cellValues(4), _numberFormat, _cellValues(5), _numberFormat, _cellValues(6), _numberFormat, _cellValues(7), _numberFormat, _cellValues(8), _numberFormat, _document)
             End If
             ' Resetting the count makes the next predictor rewrite the headers; a blank line
             ' closes each section.

@@ -9,7 +9,7 @@ Namespace Reporting
 		''' CoxReportBuilder reads and writes them directly, and renaming one means updating each
 		''' part that uses it.
 		''' </summary>
-		Private _scratchValue As Double
+		Private _sheetValue As Double
 		Private _lowerLimit As Double
 		Private _upperLimit As Double
 
@@ -26,7 +26,7 @@ Namespace Reporting
 		Private _outputIndex As Integer
 		Private _censorCode As Integer
 		Private _chiSquare As Double
-		Private _stepSize As Double
+		Private _waldPValue As Double
 		Private _rowsPerPage As Integer
 		''' <summary>
 		''' Arrays declared without bounds stay Nothing until ReDim sizes them, so indexing them or
@@ -38,8 +38,8 @@ Namespace Reporting
 		Private _chiSquare2 As Double
 		Private _categoryText As String
 		Private _primaryFactors() As Factors.FactorType
-		Private _columnGap As Integer
-		Private _covariateCount As Integer
+		Private _numberFormat As Integer
+		Private _decimalsChoice As Integer
 		Private _labels() As String
 		Private _censorCount As Integer
 		Private _eventCount As Integer
@@ -101,10 +101,10 @@ Namespace Reporting
 		Private _headerRow() As Object
 		Private _footerValues() As Object
 		Private _addedTerm As Integer
-		Private _poissonDetails() As PoissonModels.PoisSSDetType
+		Private _stepwiseDetails() As PoissonModels.PoisSSDetType
 		Private _sampleCountTotal As Integer
 		Private _pValue As Double
-		Private _poissonSummaries() As PoissonModels.PoisSSSumType
+		Private _stepwiseSummaries() As PoissonModels.PoisSSSumType
 		Private _adjustedValue As Double
 		Private _expectedCounts() As Double
 
