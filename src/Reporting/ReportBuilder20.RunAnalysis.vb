@@ -255,9 +255,9 @@ L2900:
         _statsResult.PageFlag = _correlationMatrices.ParamPos(19)
         _scatterPlotMode.ConnectPoints = _chartStyles(52).Values(0)
 
-        _startColumn = CellWriter.GetCount()
-        _printWidth = 1
-        _printHeight = _startColumn
+        _caseRowCount = CellWriter.GetCount()
+        _firstRow = 1
+        _lastRow = _caseRowCount
 
         _probThreshold = MathHelper.ReadDouble(_chartStyles(8).Values(0))
         _statsResult.Threshold = _correlationMatrices.ProbThreshold

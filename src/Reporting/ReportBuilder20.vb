@@ -109,7 +109,7 @@ Partial Friend NotInheritable Class ReportBuilder20
     Dim _lastIndex As Integer
     Dim _startRow As Integer
     Dim _endRow As Integer
-    Dim _startColumn As Integer
+    Dim _caseRowCount As Integer
     Dim _endColumn As Integer
     Dim _tableColumns As Integer
     Dim _chartStyles() As ReportTypes.CellRecord
@@ -122,8 +122,8 @@ Partial Friend NotInheritable Class ReportBuilder20
     Dim _formattedText As String
     Dim _precision As Integer
     Dim _textLines() As String
-    Dim _printWidth As Integer
-    Dim _printHeight As Integer
+    Dim _firstRow As Integer
+    Dim _lastRow As Integer
     Dim _columnHeaders() As String
     ''' <summary>
     ''' An upper bound of 18 gives 19 rulers, indexes 0 through 18.
