@@ -199,10 +199,10 @@ Partial Public NotInheritable Class PanelFrm
                                     If InStr(.Caption, StringTable.GetString(336927)) Then LastButtonType = Enums._ButtonType.SubHeadingPanel_26
                             End Select
 
-                            ' A vertical spacer passes VarValue as its size and forces ShowBorders
+                            ' A vertical spacer passes VarValue as its size and forces StartsNewRow
                             ' on before the calculation.
                             If LastButtonType = Enums._ButtonType.VertSpacer_28 Then
-                                ButtonCalc.ShowBorders = True
+                                ButtonCalc.StartsNewRow = True
                                 ObjTop = ButtonCalc.CalculateWidth(LastButtonType, 0, CInt(.VarValue(0)), 0, False)
                             Else
                                 ObjTop = ButtonCalc.CalculateWidth(LastButtonType, 0, 0, .MeasuredSize, True)
@@ -245,16 +245,16 @@ Partial Public NotInheritable Class PanelFrm
                                 Next j
 
                                 ' Objects whose tops are less than 5 apart count as one row.
-                                ' Borders are turned off unless the next object is bulleted or a
+                                ' StartsNewRow is cleared unless the next object is bulleted or a
                                 ' spacer.
                                 If TopLoc(LevelIndex(CurrPanel)) < TopLoc(NextID) + 5 And TopLoc(LevelIndex(CurrPanel)) > TopLoc(NextID) - 5 Then
                                     Select Case ButtonCalc.KindFor(CType(ControlDefs(NextID).ControlType, Enums._ButtonType))
                                         Case ButtonMetrics.ButtonCategory.Bulleted, ButtonMetrics.ButtonCategory.Spacer
                                         Case Else
-                                            ButtonCalc.ShowBorders = False
+                                            ButtonCalc.StartsNewRow = False
                                     End Select
                                 Else
-                                    ButtonCalc.ShowBorders = True
+                                    ButtonCalc.StartsNewRow = True
                                 End If
                             End If
                         End If

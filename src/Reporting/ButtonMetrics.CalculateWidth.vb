@@ -19,7 +19,7 @@ Namespace Reporting
                 If forcedWidth <> 0 Then
                     'A width passed in by the caller is used as it is.
                     result = forcedWidth
-                ElseIf ShowBorders Then
+                ElseIf StartsNewRow Then
                     ' extra depends first on the control's kind and then on HeaderStyle. Kinds
                     ' with no case here, including Blank, keep extra at 0, so they advance only by
                     ' offset.
@@ -488,7 +488,7 @@ Namespace Reporting
                     ' This runs after the width is worked out, so it receives ShowTotals after any
                     ' clearing above. It also runs on the forced-width path, where nothing above
                     ' has changed.
-                    ApplyKind(kind, HeaderStyle, ShowTotals, forcedWidth, ShowBorders)
+                    ApplyKind(kind, HeaderStyle, ShowTotals, forcedWidth, StartsNewRow)
                 End If
                 Return result
             End Function

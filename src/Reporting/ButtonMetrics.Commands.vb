@@ -112,7 +112,7 @@ Partial Module ButtonMetrics
             Next partIndex
 
             ' Called after the string is built, so nothing it does can change this command.
-            ApplyKind(ButtonCategory.Bulleted, HeaderStyle, ShowTotals, columnCount, ShowBorders)
+            ApplyKind(ButtonCategory.Bulleted, HeaderStyle, ShowTotals, columnCount, StartsNewRow)
 
             Return result
 
@@ -244,7 +244,7 @@ Partial Module ButtonMetrics
                 result += parts(partIndex) & If(partIndex < lastIndex, StringTable.GetString(76846), "")
             Next partIndex
 
-            ApplyKind(ButtonCategory.Wrapped, HeaderStyle, ShowTotals, columnCount, ShowBorders)
+            ApplyKind(ButtonCategory.Wrapped, HeaderStyle, ShowTotals, columnCount, StartsNewRow)
 
             ' An index of 0 or less adds no check box and leaves commands untouched.
             If index > 0 Then
@@ -386,7 +386,7 @@ Partial Module ButtonMetrics
                 result += parts(partIndex) & If(partIndex < lastIndex, StringTable.GetString(76846), "")
             Next
 
-            ApplyKind(ButtonCategory.Banner, HeaderStyle, ShowTotals, columnCount, ShowBorders)
+            ApplyKind(ButtonCategory.Banner, HeaderStyle, ShowTotals, columnCount, StartsNewRow)
 
             Return result
 
@@ -458,7 +458,7 @@ Partial Module ButtonMetrics
                 End If
             Next
 
-            ApplyKind(category, HeaderStyle, ShowTotals, columnCount, ShowBorders)
+            ApplyKind(category, HeaderStyle, ShowTotals, columnCount, StartsNewRow)
 
             Return result
 

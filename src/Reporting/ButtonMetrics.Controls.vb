@@ -64,7 +64,7 @@ Partial Module ButtonMetrics
             Next
             ' ApplyKind runs after the line is built, so whatever it changes affects only later
             ' calls, not the string returned here.
-            ApplyKind(category, HeaderStyle, ShowTotals, span, ShowBorders)
+            ApplyKind(category, HeaderStyle, ShowTotals, span, StartsNewRow)
             Return result
         End Function 'BuildControlLine
 
@@ -157,7 +157,7 @@ Partial Module ButtonMetrics
             For partIndex = 1 To lastIndex
                 result = result & parts(partIndex) & If(partIndex < lastIndex, GetString(76846), "")
             Next
-            ApplyKind(ButtonCategory.Underline, HeaderStyle, ShowTotals, span, ShowBorders)
+            ApplyKind(ButtonCategory.Underline, HeaderStyle, ShowTotals, span, StartsNewRow)
             Return result
         End Function 'BuildCheckBox
 
@@ -207,7 +207,7 @@ Partial Module ButtonMetrics
             Next
             ' Wrapped headings skip ApplyKind, so a wrapped check box button leaves that state
             ' untouched.
-            If HeaderStyle <> ButtonCategory.Wrapped Then ApplyKind(ButtonCategory.Divider, HeaderStyle, ShowTotals, span, ShowBorders)
+            If HeaderStyle <> ButtonCategory.Wrapped Then ApplyKind(ButtonCategory.Divider, HeaderStyle, ShowTotals, span, StartsNewRow)
             Return result
         End Function 'BuildCheckBoxButton
 
@@ -253,7 +253,7 @@ Partial Module ButtonMetrics
             For partIndex = 1 To lastIndex
                 result = result & parts(partIndex) & If(partIndex < lastIndex, GetString(76846), "")
             Next
-            ApplyKind(ButtonCategory.Bordered, HeaderStyle, ShowTotals, span, ShowBorders)
+            ApplyKind(ButtonCategory.Bordered, HeaderStyle, ShowTotals, span, StartsNewRow)
             Return result
         End Function 'BuildRadioButton
 
@@ -301,7 +301,7 @@ Partial Module ButtonMetrics
             For partIndex = 1 To lastIndex
                 result = result & parts(partIndex) & If(partIndex < lastIndex, GetString(76846), "")
             Next
-            ApplyKind(ButtonCategory.Numbered, HeaderStyle, ShowTotals, span, ShowBorders)
+            ApplyKind(ButtonCategory.Numbered, HeaderStyle, ShowTotals, span, StartsNewRow)
             Return result
         End Function 'BuildLabel
 
@@ -347,7 +347,7 @@ Partial Module ButtonMetrics
             For partIndex = 1 To lastIndex
                 result = result & parts(partIndex) & If(partIndex < lastIndex, GetString(76846), "")
             Next
-            ApplyKind(ButtonCategory.Centered, HeaderStyle, ShowTotals, span, ShowBorders)
+            ApplyKind(ButtonCategory.Centered, HeaderStyle, ShowTotals, span, StartsNewRow)
             Return result
         End Function 'BuildLabelTitle
     End Structure 'ButtonWidthCalculator

@@ -43,7 +43,7 @@ Partial Module ButtonMetrics
             Columns = depth
             FirstColumn = 25
             HeaderStyle = ButtonCategory.Blank
-            ShowBorders = True
+            StartsNewRow = True
             ShowTotals = False
             IsBold = False
             IsItalic = False
@@ -74,11 +74,11 @@ Partial Module ButtonMetrics
 
         ''' <summary>Controls built after EndScan stay on the row of the one before, until BeginScan.</summary>
         Public Sub EndScan()
-            ShowBorders = False
+            StartsNewRow = False
         End Sub
 
         Public Sub BeginScan()
-            ShowBorders = True
+            StartsNewRow = True
         End Sub
 
         ''' <summary>SaveLevel keeps the current top; each RestoreLevel goes back to it for another column.</summary>

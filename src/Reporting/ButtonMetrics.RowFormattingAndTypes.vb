@@ -122,7 +122,7 @@ Partial Module ButtonMetrics
             ' returned here.
             ApplyKind( _
                 kind, HeaderStyle, _
-                ShowTotals, span, ShowBorders _
+                ShowTotals, span, StartsNewRow _
             )
 
             ' Return
@@ -312,7 +312,7 @@ Partial Module ButtonMetrics
             ApplyKind( _
                 ButtonCategory.Line, _
                 HeaderStyle, ShowTotals, _
-                span, ShowBorders _
+                span, StartsNewRow _
             )
 
             ' Return
@@ -408,7 +408,7 @@ Partial Module ButtonMetrics
 
             ApplyKind( _
                 kind, HeaderStyle, _
-                ShowTotals, span, ShowBorders _
+                ShowTotals, span, StartsNewRow _
             )
 
             ' Return

@@ -15,7 +15,7 @@ Namespace Reporting
             Public Padding As Integer
             Public Spacing As Integer
             Public MaxWidth As Integer
-            Public ShowBorders As Boolean
+            Public StartsNewRow As Boolean
             Public ShowTotals As Boolean
             Public IsBold As Boolean
             Public IsItalic As Boolean
@@ -215,7 +215,7 @@ Namespace Reporting
                 Next
                 ' Records a row as the last control, so the next sub-heading takes the Case Else
                 ' spacing. It also clears ShowTotals.
-                ApplyKind(ButtonCategory.Header, HeaderStyle, ShowTotals, 0, ShowBorders)
+                ApplyKind(ButtonCategory.Header, HeaderStyle, ShowTotals, 0, StartsNewRow)
                 Return result
             End Function
 
@@ -275,7 +275,7 @@ Namespace Reporting
                 For k = 1 To count
                     result = result & parts(k) & If(k < count, StringTable.GetString(76846), "")
                 Next
-                ApplyKind(ButtonCategory.Indented, HeaderStyle, ShowTotals, 0, ShowBorders)
+                ApplyKind(ButtonCategory.Indented, HeaderStyle, ShowTotals, 0, StartsNewRow)
                 ' Cleared so that a sub-heading following rows under this heading steps down 3,
                 ' not back 7.
                 IsBold = False
@@ -327,7 +327,7 @@ Namespace Reporting
                     result = result & parts(k) & If(k < count, StringTable.GetString(76846), "")
                 Next
                 ' Plain is set at any level, so a following sub-heading adds no step.
-                ApplyKind(ButtonCategory.Plain, HeaderStyle, ShowTotals, level, ShowBorders)
+                ApplyKind(ButtonCategory.Plain, HeaderStyle, ShowTotals, level, StartsNewRow)
                 ' Read by the next BuildSubHeadingPanel. It is set here and cleared by
                 ' BuildHeadingPanel, and it chooses the -7 step over the +3 step.
                 IsBold = True
