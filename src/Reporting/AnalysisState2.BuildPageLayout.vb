@@ -68,7 +68,7 @@ Namespace Reporting
                 ' four summary sections; otherwise only the alternate page is built.
                 If SampleIndices(1) > 1 Then
                     WriteFactorSectionTitle()
-                    WriteHeader()
+                    WriteOverallTestRow()
                     WriteDetailReport()
                     WriteHeterogeneitySummary()
                 Else

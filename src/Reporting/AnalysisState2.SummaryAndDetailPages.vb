@@ -46,7 +46,7 @@ Namespace Reporting
             ReportPrinter.WriteBlankLine(_sheet)
         End Sub
 
-        Private Sub WriteHeaderRow()
+        Private Sub WriteOverallTestRow()
             If Attempt <> 0 Then
                 InputFormula = StringTable.GetString(193246)
             Else
@@ -60,10 +60,6 @@ Namespace Reporting
                 verdict = StringTable.GetString(1299760)
             End If
             ReportPrinter.WriteCells(StringTable.GetString(1299839) & InputFormula, 0, ValueFormatter.FormatValue(LinRegOptions.TestStatistic, AppraisalFormat.TestStats), _decimalPlaces, ValueFormatter.FormatValue(LinRegOptions.PValue, AppraisalFormat.PVals), _decimalPlaces, verdict, 0, _sheet)
-        End Sub
-
-        Private Sub WriteHeader()
-            WriteHeaderRow()
         End Sub
 
         Private Sub WriteDetailReport()
