@@ -365,18 +365,18 @@ Namespace Reporting
                 WriteSummaryPage()
             End If
 
-            ' The Cox sections and the Poisson table are skipped when ReportType is 0, even if
+            ' The Cox sections and the stepwise table are skipped when ReportType is 0, even if
             ' their cells are set.
             If _chartSeries(30).pDataValue(0) <> 0 And _analysis.ReportType <> 0 Then
                 WriteCoxSections()
             End If
 
             If _chartSeries(31).pDataValue(0) <> 0 And _analysis.ReportType <> 0 Then
-                WritePoissonTable()
+                WriteStepwiseTable()
             End If
 
             If _chartSeries(23).pDataValue(0) <> 0 Then
-                WritePoissonSections()
+                WriteRegressionCoefficients()
             End If
 
             If _chartSeries(25).pDataValue(0) <> 0 Then

@@ -1,7 +1,7 @@
 Namespace Reporting
 Partial Friend NotInheritable Class CoxReportBuilder
 
-    Private Sub WritePoissonSections()
+    Private Sub WriteRegressionCoefficients()
 
         ReportSettings.PageLayout.OutputWidth = 7 + _model.NumActiveXs
         _lineCount = 0

@@ -87,7 +87,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
         ReportPrinter.WriteBlankLine(_document)
     End Sub
 
-    Private Sub WritePoissonTable()
+    Private Sub WriteStepwiseTable()
         ReportSettings.PageLayout.OutputWidth = 7 + _logRowCount
         _lineCount = 0
         ReportPrinter.AddSectionEntry(15, 15, _sectionCount, _sections)
