@@ -66,15 +66,15 @@ Partial Friend NotInheritable Class CoxReportBuilder
             ' A zero standard error would divide by zero, so the statistic, p-value and partial R²
             ' are skipped.
             If _standardError > 0 Then
-                _residualVariance = _model.B(_currentIndex) / _standardError
-                _chiSquare2 = _residualVariance * _residualVariance
+                _zValue = _model.B(_currentIndex) / _standardError
+                _chiSquare2 = _zValue * _zValue
 
                 ' Partial R² is chi² / (adjustment - predictors + chi²); for example, chi² 4,
                 ' adjustment 100 and 4 predictors give 4 / 100 = 0.04.
                 _adjustedValue = _chiSquare2 / (_adjustment - _model.NumActiveXs + _chiSquare2)
 
-                _waldPValue = 1 - NormalDistribution.ChiSquareCdf(_residualVariance * _residualVariance, 1)
-                _cellValues(6) = ValueFormatter.FormatValue(_residualVariance, _labels(3))
+                _waldPValue = 1 - NormalDistribution.ChiSquareCdf(_zValue * _zValue, 1)
+                _cellValues(6) = ValueFormatter.FormatValue(_zValue, _labels(3))
 
                 _cellValues(7) = ValueFormatter.FormatValue(_waldPValue, _labels(5))
                 _cellValues(8) = ValueFormatter.FormatValue(_adjustedValue, _labels(13))

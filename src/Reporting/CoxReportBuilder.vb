@@ -152,7 +152,7 @@ Namespace Reporting
 		Private _summaryValues() As Object
 		Private _footnote As String
 
-		Private _residualVariance As Double
+		Private _zValue As Double
 
 
 		'DEFAULT CONSTRUCTOR
