@@ -509,7 +509,7 @@ Namespace Reporting
 
             ' Only the second pass stores the Xbar values in the sheet before drawing; the first
             ' pass draws straight from ComputeChartData.
-            ConvertXbarValues()
+            StoreXbarValues()
             DrawSecondPassChart()
             DrawCharts()
             ReportPrinter.ReserveSectionSlots(FontSize, PointCountY, SectionItems, LabelTexts)

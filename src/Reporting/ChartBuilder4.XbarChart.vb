@@ -280,7 +280,7 @@ Partial Friend NotInheritable Class ChartBuilder4
 
 	End Sub
 
-	Private Sub ConvertXbarValues()
+	Private Sub StoreXbarValues()
 
 
 		' A FontSize of zero skips the conversion and its note.
