@@ -32,7 +32,7 @@ Namespace Reporting
 						ByRef currentKind As ButtonCategory, _
 						ByRef isStacked As Boolean, _
 						ByVal level As Integer, _
-						ByVal isInline As Boolean)
+						ByVal startsNewRow As Boolean)
 
 
 				'Determine new indent level
@@ -52,17 +52,17 @@ Namespace Reporting
                         NextIndent = kind
 
                     Case ButtonCategory.Centered, ButtonCategory.Numbered
-                        ' Only an inline control at level 0 becomes the current kind; otherwise
+                        ' Only a control starting a new row at level 0 becomes the current kind; otherwise
                         ' the previous kind stays.
-                        If isInline And level = 0 Then NextIndent = kind
+                        If startsNewRow And level = 0 Then NextIndent = kind
                     Case ButtonCategory.Bold, ButtonCategory.Italic, ButtonCategory.Banner, _
                         ButtonCategory.Spreadsheet, ButtonCategory.Footer, ButtonCategory.Caption
-                        If isInline And level = 0 Then
+                        If startsNewRow And level = 0 Then
                             NextIndent = kind
                         ElseIf level = 0 Then
                             Select Case currentKind
 
-                                ' Only after these kinds does a non-inline control become current,
+                                ' Only after these kinds does a control on the same row become current,
                                 ' and it is then marked as stacked under them.
                                 Case ButtonCategory.Underline, ButtonCategory.Centered, ButtonCategory.Numbered, _
                                     ButtonCategory.Bordered, ButtonCategory.Divider
@@ -71,10 +71,10 @@ Namespace Reporting
                             End Select
                         End If
 					Case ButtonCategory.Underline, ButtonCategory.Bordered, ButtonCategory.Divider
-                        If isInline And level = 0 Then
+                        If startsNewRow And level = 0 Then
                             NextIndent = kind
                         ElseIf level = 0 Then
-                            ' When not inline, only a preceding Numbered kind is replaced.
+                            ' On the same row, only a preceding Numbered kind is replaced.
                             If currentKind = ButtonCategory.Numbered Then NextIndent = kind
                         End If
 					' Clears stacking without changing the current kind.
