@@ -47,7 +47,7 @@ Namespace FENBEFEN
           End If
         End If
 
-        ReportPrinter.Invoke(ResidualLabel, 0, ResidualNumerator, DefaultIndex, ResidualDenominator, DefaultIndex, ValueFormatter.FormatValue(ResidualShare, StringTable.GetString(894553)), DefaultIndex, ValueFormatter.FormatValue(ResidualRatio, StringTable.GetString(892374)), DefaultIndex, ReportWriterRange)
+        ReportPrinter.WriteRow(ResidualLabel, 0, ResidualNumerator, DefaultIndex, ResidualDenominator, DefaultIndex, ValueFormatter.FormatValue(ResidualShare, StringTable.GetString(894553)), DefaultIndex, ValueFormatter.FormatValue(ResidualRatio, StringTable.GetString(892374)), DefaultIndex, ReportWriterRange)
       Next
 
       For Position = 1 To TableEndIndex
@@ -75,7 +75,7 @@ Namespace FENBEFEN
           SectionRatio = 0
         End If
 
-        ReportPrinter.Invoke(SectionLabel, 0, SectionNumerator, DefaultIndex, SectionDenominator, DefaultIndex, ValueFormatter.FormatValue(SectionShare, StringTable.GetString(894553)), DefaultIndex, ValueFormatter.FormatValue(SectionRatio, StringTable.GetString(892374)), DefaultIndex, ReportWriterRange)
+        ReportPrinter.WriteRow(SectionLabel, 0, SectionNumerator, DefaultIndex, SectionDenominator, DefaultIndex, ValueFormatter.FormatValue(SectionShare, StringTable.GetString(894553)), DefaultIndex, ValueFormatter.FormatValue(SectionRatio, StringTable.GetString(892374)), DefaultIndex, ReportWriterRange)
       Next
 
       ReportPrinter.WriteBlankLine(ReportWriterRange)
@@ -206,7 +206,7 @@ Namespace FENBEFEN
           ReportWriterRange.PictureSizeFlag = 1
         End If
         ReportWriterRange.FirstSectionTitle = 1
-        ReportPrinter.ResolveSettings(ParamStartIndex, _labels(30), 30, 30, 7, ParameterNames, RulerWidth, _labels, _rulers, SectionList, ReportWriterRange)
+        ReportPrinter.WritePictureSection(ParamStartIndex, _labels(30), 30, 30, 7, ParameterNames, RulerWidth, _labels, _rulers, SectionList, ReportWriterRange)
       End If
     End Sub
 
@@ -220,7 +220,7 @@ Namespace FENBEFEN
           ReportWriterRange.PictureSizeFlag = 1
         End If
         ReportWriterRange.FirstSectionTitle = 1
-        ReportPrinter.ResolveSettings(DiffOrderSpan, _labels(68), 68, 68, 7, ColumnLabels, RulerWidth, _labels, _rulers, SectionList, ReportWriterRange)
+        ReportPrinter.WritePictureSection(DiffOrderSpan, _labels(68), 68, 68, 7, ColumnLabels, RulerWidth, _labels, _rulers, SectionList, ReportWriterRange)
       End If
     End Sub
 

@@ -73,7 +73,7 @@ Partial Public NotInheritable Class ARIMA11
 
         VariableNumber = Factors(1).Var.VarNo
 
-        ModelLabel2 = Reporting.ColumnWriter.BuildEquation(Factors(1), LagCount2, 0)
+        ModelLabel2 = Reporting.ColumnWriter.FormatFactor(Factors(1), LagCount2, 0)
 
         ' BaseLabel keeps the plain equation, before the log wrapper or any drift or mean suffix
         ' is added.
@@ -107,7 +107,7 @@ Partial Public NotInheritable Class ARIMA11
         ReDim ModelValues(VariableCount)
         ModelValues(1) = Factors(1).Var
 
-        ParameterIndex = Reporting.CellWriter.GetParameterIndex()
+        ParameterIndex = Reporting.CellWriter.GetCount()
         SampleSize = Reporting.CellWriter.CountObservations(VariableNumber, ParameterIndex)
 
         DefaultIndex = CInt(DataRows(50).ParagraphValues(0))
@@ -185,7 +185,7 @@ Partial Public NotInheritable Class ARIMA11
         Reporting.ProgressReporter.DoEvents()
         ComputeAutocorrelation()
         Reporting.ProgressReporter.DoEvents()
-        ApplyDifferencing()
+        SetStartIndex()
         Reporting.ProgressReporter.DoEvents()
         ' Flags tested with <> 0 accept any nonzero value. CalendarFlag and ExogenousFlag above
         ' require exactly 1.

@@ -116,14 +116,14 @@ Namespace FENBEFEN
                             Labels(I) = StringTable.GetString(2549)
                         End If
                     Case Else
-                        Labels(I) = IndexHelper.GetLevelLabs(LabelOpt - 1, 20, True)
+                        Labels(I) = IndexHelper.GetDecimalFormat(LabelOpt - 1, 20, True)
                 End Select
             Next
             'Set titles
             ReDim LabelTable(23)
 
-            SpecParser.ParseIndexList(1, Me.OptionTable(1).ParagraphValues(0), ReportSettings.ActiveSkin, NumVar, Vars, False, "")
-            SpecParser.ParseIndexList(0, Me.OptionTable(22).ParagraphValues(0), ReportSettings.ActiveSkin, NumEffects, EV, False, "")
+            SpecParser.ParseIndexList(1, Me.OptionTable(1).ParagraphValues(0), ReportSettings.SheetColumnCount, NumVar, Vars, False, "")
+            SpecParser.ParseIndexList(0, Me.OptionTable(22).ParagraphValues(0), ReportSettings.SheetColumnCount, NumEffects, EV, False, "")
 
             '-----------------------------------
             'Collect variable numbers
@@ -162,7 +162,7 @@ Namespace FENBEFEN
                     If .VarNo > VariabCntr1 Then
                         VariabCntr1 = .VarNo
                     End If
-                    S1(CASCntr1) = Trim(CellWriter.ComputeLimit(LabelType, 0, 0, Vars(VariabCntr)))
+                    S1(CASCntr1) = Trim(CellWriter.GetVariableName(LabelType, 0, 0, Vars(VariabCntr)))
                 End With
             Next
 
@@ -178,7 +178,7 @@ Namespace FENBEFEN
                     If .VarNo > VariabCntr1 Then
                         VariabCntr1 = .VarNo
                     End If
-                    S1(CASCntr1) = Trim(CellWriter.ComputeLimit(LabelType, 0, 0, .VarNo))
+                    S1(CASCntr1) = Trim(CellWriter.GetVariableName(LabelType, 0, 0, .VarNo))
                     .InternalType = Enums._InternalType.Text
                 End With
             End If

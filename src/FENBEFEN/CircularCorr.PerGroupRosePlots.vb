@@ -83,13 +83,13 @@ Partial Public NotInheritable Class CircularCorr
 					ReDim SpInParms.GroupName(1)
 					
 					If _roseSettings.GroupVar > 0 Then
-						_plotSettings.GroupVName = CellWriter.ComputeLimit(_groupVarIndex, 0, 0, _scatterPlots(1).PD.GroupVars(1))
+						_plotSettings.GroupVName = CellWriter.GetVariableName(_groupVarIndex, 0, 0, _scatterPlots(1).PD.GroupVars(1))
 					End If
 					
 					ProgressReporter.ResizeGroups(_scatterPlots(1).PD.NumGroups, _scatterPlots(1).PD.MaxGroupVars, _scatterPlots(1).PD.GroupVars, _scatterPlots(1).PD.NumGroupVars, _sectionInfos)
 					_groupVarFlag = 0
 					If _scatterPlots(1).PD.GroupVars(1) > 0 Then
-						_noteRow = _sectionInfos(_rosePlotIndex).LevelCodes(1)
+						_noteRow = _sectionInfos(_rosePlotIndex).VNum(1)
 						_groupNameValue = CellWriter.ComputeLabel(_sectionInfos(_rosePlotIndex).LevelValues(1), _factorList(1), _groupCounter, 0, "", _factorValue)
 						Select Case VarType(_sectionInfos(_rosePlotIndex).LevelValues(1))
 							' A Null or Empty level value gives a blank group name; string values
@@ -112,7 +112,7 @@ Partial Public NotInheritable Class CircularCorr
 					_rosePlotFileNames(_metaCount) = FileHelper.BuildFileName(StringTable.GetString(377362), StringTable.GetString(566434))
 					SpInParms.MetaFileName = _rosePlotFileNames(_metaCount)
 					
-					SpInParms.EditInteractive = CInt(_inputLists(_inputGroupIndex).Vector(0))
+					SpInParms.EditInteractive = CInt(_inputLists(_inputGroupIndex).Values(0))
 					SpInParms.Formtype = Enums._FormType.RosePlotFrm
 					' The editing dialog appears only when the interactive flag is nonzero and the
 					' run is not in batch mode.
@@ -120,20 +120,20 @@ Partial Public NotInheritable Class CircularCorr
 						With Reporting.AppContext.ActiveDocument.GetRosePlotForm()
 							.RosePlotIn1.SPL = SpInParms.Clone
 							.RosePlotIn1.SPL.GraphicsInitType = 2
-							.RosePlotIn1.InString = CStr(_inputLists(_inputIndex).Vector(0))
+							.RosePlotIn1.InString = CStr(_inputLists(_inputIndex).Values(0))
 							.RosePlotIn1.XYData = PloyMainY.Clone
 							Dim DialogAnswer As System.Windows.Forms.DialogResult = Reporting.AppContext.ActiveDocument.GetRosePlotForm().ShowDialog()
 							' A cancelled dialog leaves the stored settings string unchanged;
 							' otherwise the edited string is written back and used for the plot
 							' below.
 							If Not Reporting.AppContext.ActiveDocument.GetRosePlotForm().Cancelled Then
-								_inputLists(_inputIndex).Vector(0) = .RosePlotIn1.InString
+								_inputLists(_inputIndex).Values(0) = .RosePlotIn1.InString
 							End If
 							Reporting.AppContext.ActiveDocument.GetRosePlotForm().Dispose()
 						End With
 					End If
 					
-					LaunchRosePlot(SpInParms, PloyMainY, _inputLists(_inputIndex).Vector(0))
+					LaunchRosePlot(SpInParms, PloyMainY, _inputLists(_inputIndex).Values(0))
 					
 				End If
 			End If

@@ -95,7 +95,7 @@ Partial Public NotInheritable Class GeoRegCode
                 End If
             Case Else
                 ' A non-zero choice n is passed on as the zero-based index n - 1.
-                Formats(JM34) = Reporting.IndexHelper.IntToChar(JMInt - 1, 20, True)
+                Formats(JM34) = Reporting.IndexHelper.GetDecimalFormat(JMInt - 1, 20, True)
 
             End Select
         Next JM34
@@ -167,7 +167,7 @@ Partial Public NotInheritable Class GeoRegCode
         GeoRegSum.NumVars = GeoRegSum.Model.NumXVars + 1
         GeoRegSum.YPos = GeoRegSum.NumVars
         GeoRegSum.YVarNo = YVars(1).Var.VarNo
-        GeoRegSum.YName = Reporting.ColumnWriter.VariableNameFromFactorPosition(YVars(1), _missingCount, 0)
+        GeoRegSum.YName = Reporting.ColumnWriter.FormatFactor(YVars(1), _missingCount, 0)
 
         ReDim GeoRegSum.Model.Vars(GeoRegSum.NumVars)
 
@@ -208,7 +208,7 @@ Partial Public NotInheritable Class GeoRegCode
             GeoRegSum.FPos = GeoRegSum.NumVars
             GeoRegSum.Model.Vars(GeoRegSum.FPos) = CType(FreqFactors(1).Clone(), Reporting.Factors.FactorType)
             GeoRegSum.FVarNo = FreqFactors(1).Var.VarNo
-            GeoRegSum.FName = Reporting.ColumnWriter.VariableNameFromFactorPosition(FreqFactors(1), _missingCount, 0)
+            GeoRegSum.FName = Reporting.ColumnWriter.FormatFactor(FreqFactors(1), _missingCount, 0)
             GeoRegSum.Model.Vars(GeoRegSum.FPos).Fixed = 4
         Else
             GeoRegSum.FPos = 0
@@ -219,7 +219,7 @@ Partial Public NotInheritable Class GeoRegCode
             GeoRegSum.NumVars = GeoRegSum.NumVars + 1
             ReDim Preserve GeoRegSum.Model.Vars(0 To GeoRegSum.NumVars)
             GeoRegSum.TPos = GeoRegSum.NumVars
-            GeoRegSum.TName = Reporting.ColumnWriter.VariableNameFromFactorPosition(TermFactors(1), _missingCount, 0)
+            GeoRegSum.TName = Reporting.ColumnWriter.FormatFactor(TermFactors(1), _missingCount, 0)
             GeoRegSum.Model.Vars(GeoRegSum.NumVars) = CType(TermFactors(1).Clone(), Reporting.Factors.FactorType)
             GeoRegSum.TVarNo = TermFactors(1).Var.VarNo
             GeoRegSum.Model.Vars(GeoRegSum.TPos).Fixed = 1
@@ -227,9 +227,9 @@ Partial Public NotInheritable Class GeoRegCode
             GeoRegSum.TPos = 0
         End If
 
-        Call Reporting.CellWriter.CheckFactor(GeoRegSum.Model.Vars(GeoRegSum.YPos))
+        Call Reporting.CellWriter.PrepareFactor(GeoRegSum.Model.Vars(GeoRegSum.YPos))
         For TC = 1 To GeoRegSum.NumCXVars
-            Call Reporting.CellWriter.CheckFactor(GeoRegSum.Model.Vars(GeoRegSum.NumNXVars + TC))
+            Call Reporting.CellWriter.PrepareFactor(GeoRegSum.Model.Vars(GeoRegSum.NumNXVars + TC))
         Next TC
 
         ReDim GeoRegSum.Model.VLab(0 To GeoRegSum.NumVars)
@@ -242,7 +242,7 @@ Partial Public NotInheritable Class GeoRegCode
         ' _modelDegrees ends as the largest VarNo among the model variables. For example, VarNos
         ' 3, 7 and 2 give 7.
         For j = 1 To GeoRegSum.NumVars
-            GeoRegSum.Model.VLab(j) = Reporting.ColumnWriter.VariableNameFromFactorPosition(GeoRegSum.Model.Vars(j), _missingCount, 0)
+            GeoRegSum.Model.VLab(j) = Reporting.ColumnWriter.FormatFactor(GeoRegSum.Model.Vars(j), _missingCount, 0)
             _valueTypes(j) = CType(GeoRegSum.Model.Vars(j).Var.Clone(), Reporting.DataTypes.ValueType)
             If _modelDegrees < GeoRegSum.Model.Vars(j).Var.VarNo Then
                 _modelDegrees = GeoRegSum.Model.Vars(j).Var.VarNo
@@ -281,7 +281,7 @@ Partial Public NotInheritable Class GeoRegCode
         End If
 
         ' A result below 2 stops the run with a message about filters.
-        _iterationLimit = Reporting.CellWriter.GetModel()
+        _iterationLimit = Reporting.CellWriter.GetCount()
         If _iterationLimit < 2 Then
             GeoRegSum.FormError = "Check filters."
             GoTo Combine6
@@ -418,7 +418,7 @@ Partial Public NotInheritable Class GeoRegCode
         End If
 
 
-        ' ResolveSettings below runs only if this value is above zero after the plots.
+        ' WritePictureSection below runs only if this value is above zero after the plots.
         _lastFormId = 0
 
         If _termArray(37).ParagraphValues(0) <> 0 Then
@@ -466,7 +466,7 @@ Combine1:
 
         If _lastFormId > 0 Then
             Report.FirstSectionTitle = 1
-            Reporting.ReportPrinter.ResolveSettings(_lastFormId, _labels(13), 13, 13, 3, _groupNames, ColumnWidth, _labels, Rulers, Sections, Report)
+            Reporting.ReportPrinter.WritePictureSection(_lastFormId, _labels(13), 13, 13, 3, _groupNames, ColumnWidth, _labels, Rulers, Sections, Report)
         End If
 
         Reporting.ReportPrinter.ReserveSectionSlots(NumSections, ColumnWidth, Sections, _labels)

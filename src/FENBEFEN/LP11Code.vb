@@ -87,11 +87,11 @@ Namespace FENBEFEN
             Dim model As LinearProgram
             Dim maxVarNo, n, o, r As Integer
 
-            SpecParser.ParseIndexList(1, OptionTable(21).ParagraphValues(0), ReportSettings.ActiveSkin, typeVarCount, typeVars, False, "")
-            SpecParser.ParseIndexList(1, OptionTable(1).ParagraphValues(0), ReportSettings.ActiveSkin, numVars, varList, False, "")
-            SpecParser.ParseIndexList(1, OptionTable(2).ParagraphValues(0), ReportSettings.ActiveSkin, relationVarCount, relationVars, False, "")
-            SpecParser.ParseIndexList(1, OptionTable(3).ParagraphValues(0), ReportSettings.ActiveSkin, rhsVarCount, rhsVars, False, "")
-            SpecParser.ParseIndexList(0, OptionTable(22).ParagraphValues(0), ReportSettings.ActiveSkin, labelVarCount, labelVars, False, "")
+            SpecParser.ParseIndexList(1, OptionTable(21).ParagraphValues(0), ReportSettings.SheetColumnCount, typeVarCount, typeVars, False, "")
+            SpecParser.ParseIndexList(1, OptionTable(1).ParagraphValues(0), ReportSettings.SheetColumnCount, numVars, varList, False, "")
+            SpecParser.ParseIndexList(1, OptionTable(2).ParagraphValues(0), ReportSettings.SheetColumnCount, relationVarCount, relationVars, False, "")
+            SpecParser.ParseIndexList(1, OptionTable(3).ParagraphValues(0), ReportSettings.SheetColumnCount, rhsVarCount, rhsVars, False, "")
+            SpecParser.ParseIndexList(0, OptionTable(22).ParagraphValues(0), ReportSettings.SheetColumnCount, labelVarCount, labelVars, False, "")
             objectiveType = CInt(OptionTable(9).ParagraphValues(0))
             lineSpacing = CInt(OptionTable(12).ParagraphValues(0))
             ' Option 12 is inverted: 0 gives lineSpacing 2, and any other value gives 0.
@@ -117,7 +117,7 @@ Namespace FENBEFEN
                             Labels(o) = StringTable.GetString(2549)
                         End If
                     Case Else
-                        Labels(o) = IndexHelper.GetFormatName(n - 1, 20, True)
+                        Labels(o) = IndexHelper.GetDecimalFormat(n - 1, 20, True)
                 End Select
             Next o
 
@@ -150,7 +150,7 @@ Namespace FENBEFEN
             ReDim VariableInfos(totalVars)
             maxVarNo = 1
             For r = 1 To totalVars
-                varNames(r) = Trim(CellWriter.ComputeLimit(nameFormat, 0.0, 0, varList(r)))
+                varNames(r) = Trim(CellWriter.GetVariableName(nameFormat, 0.0, 0, varList(r)))
                 VariableInfos(r).VarNo = varList(r)
                 If VariableInfos(r).VarNo > maxVarNo Then maxVarNo = VariableInfos(r).VarNo
             Next r
@@ -629,25 +629,25 @@ L2:
                         Case 0
                             ReportPrinter.WriteSectionTitle(StringTable.GetString(1116242), 0, ReportSection)
                             ReportPrinter.WriteBlankLine(ReportSection)
-                            ReportPrinter.Invoke(StringTable.GetString(913449), 0, StringTable.GetString(1116329),
+                            ReportPrinter.WriteRow(StringTable.GetString(913449), 0, StringTable.GetString(1116329),
                             0, StringTable.GetString(1116352), 0, headers(0, 1), 0, headers(0, 2), 0,
                             ReportSection)
-                            ReportPrinter.Invoke(StringTable.GetString(913449), 0, StringTable.GetString(1116367),
+                            ReportPrinter.WriteRow(StringTable.GetString(913449), 0, StringTable.GetString(1116367),
                             0, StringTable.GetString(1116390), 0, headers(1, 1), 0, headers(1, 2), 0,
                             ReportSection)
-                            ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(821983),
+                            ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(821983),
                             0, StringTable.GetString(81888), 0, headers(2, 1), 0, headers(2, 2), 0,
                             ReportSection)
                         Case 1
                             ReportPrinter.WriteSectionTitle(StringTable.GetString(1116405), 0, ReportSection)
                             ReportPrinter.WriteBlankLine(ReportSection)
-                            ReportPrinter.Invoke(StringTable.GetString(913449), 0, StringTable.GetString(1116329),
+                            ReportPrinter.WriteRow(StringTable.GetString(913449), 0, StringTable.GetString(1116329),
                             0, StringTable.GetString(1116352), 0, headers(0, 1), 0, headers(0, 2), 0,
                             ReportSection)
-                            ReportPrinter.Invoke(StringTable.GetString(913449), 0, StringTable.GetString(1116367),
+                            ReportPrinter.WriteRow(StringTable.GetString(913449), 0, StringTable.GetString(1116367),
                             0, StringTable.GetString(1116390), 0, headers(1, 1), 0, headers(1, 2), 0,
                             ReportSection)
-                            ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(821983),
+                            ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(821983),
                             0, StringTable.GetString(81903), 0, headers(2, 1), 0, headers(2, 2), 0,
                             ReportSection)
                     End Select
@@ -679,7 +679,7 @@ L2:
                     column += 1
                     cellValues(column) = ValueFormatter.FormatValue(functionRows(upperBoundRow).Coefficients(i), Labels(1))
                 End If
-                ReportPrinter.Invoke(cellValues(1), 0, cellValues(2), 0, cellValues(3), 0,
+                ReportPrinter.WriteRow(cellValues(1), 0, cellValues(2), 0, cellValues(3), 0,
                          cellValues(4), 0, cellValues(5), 0, ReportSection)
 
                 ' A break is inserted only when more variables remain. Resetting rowsInSection

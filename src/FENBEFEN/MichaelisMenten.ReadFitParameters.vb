@@ -47,11 +47,11 @@ Partial Public NotInheritable Class MichaelisMenten
 			D.Dbl = 2
 		End If
 
-        D.FmtB = ValueFormatter.StringPrecision2(E(68).ParagraphValues(0), D.Dbl)
-		D.FmtPr = ValueFormatter.StringPrecision2(E(67).ParagraphValues(0), D.Dbl)
-		D.FmtX = ValueFormatter.StringPrecision2(E(66).ParagraphValues(0), D.Dbl)
-		D.FmtY = ValueFormatter.StringPrecision2(E(65).ParagraphValues(0), D.Dbl)
-		D.FmtSS = ValueFormatter.StringPrecision2(E(64).ParagraphValues(0), D.Dbl)
+        D.FmtB = ValueFormatter.GetFormat(E(68).ParagraphValues(0), D.Dbl)
+		D.FmtPr = ValueFormatter.GetFormat(E(67).ParagraphValues(0), D.Dbl)
+		D.FmtX = ValueFormatter.GetFormat(E(66).ParagraphValues(0), D.Dbl)
+		D.FmtY = ValueFormatter.GetFormat(E(65).ParagraphValues(0), D.Dbl)
+		D.FmtSS = ValueFormatter.GetFormat(E(64).ParagraphValues(0), D.Dbl)
 
         RandomSource.SeedFrom(E(63).ParagraphValues(0), D.Seed)
 		D.MCActive = Math.Abs(MathHelper.fCEditVal(E(45).ParagraphValues(0)))
@@ -59,7 +59,7 @@ Partial Public NotInheritable Class MichaelisMenten
 		D.MCIters = MathHelper.fCEditVal(E(17).ParagraphValues(0))
 		D.YVar = SpecParser.ReadFirstValue(1, E(1).ParagraphValues(0))
 
-		D.FPT.LabY = CellWriter.ComputeLimit(D.VariableNames, 0.0R, 0, D.YVar)
+		D.FPT.LabY = CellWriter.GetVariableName(D.VariableNames, 0.0R, 0, D.YVar)
 
 		' The list index starts at 0; adding 1 maps it onto FuncName, so list entry 0 reads
 		' FuncName(1).
@@ -68,12 +68,12 @@ Partial Public NotInheritable Class MichaelisMenten
 
 		D.XVar = SpecParser.ReadFirstValue(1, E(3).ParagraphValues(0))
 
-		D.FPT.LabX = CellWriter.ComputeLimit(D.VariableNames, 0.0R, 0, D.XVar)
+		D.FPT.LabX = CellWriter.GetVariableName(D.VariableNames, 0.0R, 0, D.XVar)
 		D.FVar = SpecParser.ReadFirstValue(0, E(91).ParagraphValues(0))
 
 		If D.FVar > 0 Then
 
-			D.FVarName = CellWriter.ComputeLimit(D.VariableNames, 0.0R, 0, D.FVar)
+			D.FVarName = CellWriter.GetVariableName(D.VariableNames, 0.0R, 0, D.FVar)
 
 		End If
 
@@ -81,7 +81,7 @@ Partial Public NotInheritable Class MichaelisMenten
 
 		If D.GVar > 0 Then
 
-			D.GVarName = CellWriter.ComputeLimit(D.VariableNames, 0.0R, 0, D.GVar)
+			D.GVarName = CellWriter.GetVariableName(D.VariableNames, 0.0R, 0, D.GVar)
 
 		End If
 

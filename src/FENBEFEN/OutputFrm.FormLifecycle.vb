@@ -173,7 +173,7 @@ Partial Public NotInheritable Class OutputFrm
             UpdateWindowTitle()
 
 
-            DpiScaler.SetSingleForm(Me, False)
+            DpiScaler.SetScaling(Me, False)
             DpiScaler.SetForm(Me, 1330, 886, 830, 530, "")
             ' Captured after SetForm has placed the window; ShowOutputFrm moves the window back to
             ' this point.
@@ -245,22 +245,22 @@ Partial Public NotInheritable Class OutputFrm
     Private Sub InitializeMenus()
         MainMenu.ImageScalingSize = New System.Drawing.Size(16, 16)
 
-        GetSixthMenuItem().Checked = ReportSettings.DevelopersVersion
+        GetAutoAddToGalleryMenuItem().Checked = ReportSettings.DevelopersVersion
 
         If _currentView = DpiScaler.MenuState.Compact Then
-            GetFifthMenuItem().Text = StringTable.GetString(326947)
-            GetSixthMenuItem().Visible = False
-            PrintItem.Image = Nothing
+            GetOutputToGalleryMenuItem().Text = StringTable.GetString(326947)
+            GetAutoAddToGalleryMenuItem().Visible = False
+            Menu_File_SaveAs.Image = Nothing
         Else
-            GetMenuItem211().Text = StringTable.GetString(327000)
-            GetSixthMenuItem().Checked = ReportSettings.DevelopersVersion
+            GetCloseWindowMenuItem().Text = StringTable.GetString(327000)
+            GetAutoAddToGalleryMenuItem().Checked = ReportSettings.DevelopersVersion
             If _currentView = DpiScaler.MenuState.Wide Then
                 SaveItem.Visible = False
                 GetSeparator4().Visible = False
-                BookmarkMenuItem.Visible = False
-                ExportMenuItem2.Visible = False
+                Menu_File_Open.Visible = False
+                Menu_File_Recent.Visible = False
             Else
-                PrintItem.Image = Nothing
+                Menu_File_SaveAs.Image = Nothing
             End If
         End If
 
@@ -291,11 +291,11 @@ Partial Public NotInheritable Class OutputFrm
         AddHandler Menu_Tools_Macros_Play.Click, AddressOf MenuSetup.HandleToolsMenuClick
     End Sub
 
-    Private Sub OnRecentMenuOpening(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExportMenuItem2.DropDownOpening
+    Private Sub OnRecentMenuOpening(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Menu_File_Recent.DropDownOpening
         ' The recent-files target must be set before InitRecentFiles uses it.
-        _fileHandler.RecentFilesMenuItem = ExportMenuItem2
+        _fileHandler.RecentFilesMenuItem = Menu_File_Recent
         _fileHandler.InitRecentFiles()
-        GetMenuItem175().Checked = ReportSettings.RenameOutput <> 0
+        GetCreatePageBreaksMenuItem().Checked = ReportSettings.RenameOutput <> 0
     End Sub
 End Class
 End Namespace

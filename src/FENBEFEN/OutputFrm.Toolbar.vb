@@ -125,25 +125,25 @@ Partial Public NotInheritable Class OutputFrm
             If _currentView <> DpiScaler.MenuState.Wide Then
                SaveItem.PerformClick()
             Else
-               PrintItem.PerformClick()
+               Menu_File_SaveAs.PerformClick()
             End If
 
          Case CancelButton.Name
-            ExitItem.PerformClick()
+            Menu_File_Print.PerformClick()
 
          Case ClearButton.Name
             ' Focus moves to the text control first so the paste lands there.
             textControl1.Focus()
-            PasteItem.PerformClick()
+            Menu_Edit_Copy.PerformClick()
 
          Case SaveButton.Name
-            ExportMenuItem.PerformClick()
+            Menu_View_PrevPage.PerformClick()
 
          Case PrintButton.Name
-            ImportMenuItem.PerformClick()
+            Menu_View_NextPage.PerformClick()
 
          Case CopyButton.Name
-            OptionsItem.PerformClick()
+            Menu_Edit_Find.PerformClick()
 
          Case RefreshButton.Name
             Menu_Window_PASSHome.PerformClick()
@@ -160,28 +160,28 @@ Partial Public NotInheritable Class OutputFrm
          Case BrowseButton.Name
             Menu_Window_Spreadsheet.PerformClick()
 
-         ' PrintMenuItem is the item whose check mark SetTreeViewExpanded keeps, so these two
+         ' Menu_View_NavPane is the item whose check mark SetTreeViewExpanded keeps, so these two
          ' buttons switch the tree view.
          Case NextButton.Name, ResetButton.Name
-            PrintMenuItem.PerformClick()
+            Menu_View_NavPane.PerformClick()
 
          Case PreviewButton.Name
-            GetThirdMenuItem().PerformClick()
+            GetExpandTreeviewMenuItem().PerformClick()
 
          Case OkButton.Name
-            GetFourthMenuItem().PerformClick()
+            GetCollapseTreeviewMenuItem().PerformClick()
 
          Case BackButton.Name
-            OpenMenuItem.PerformClick()
+            Menu_View_FittoWidth.PerformClick()
 
          Case SettingsButton.Name
-            SaveMenuItem.PerformClick()
+            Menu_View_Maintain.PerformClick()
 
          Case ZoomInButton.Name
-            GetFirstMenuItem().PerformClick()
+            GetFitToWidthHeightMenuItem().PerformClick()
 
          Case NextPageButton.Name
-            GetFifthMenuItem().PerformClick()
+            GetOutputToGalleryMenuItem().PerformClick()
 
          Case PrevPageButton.Name
             Menu_Window_Output.PerformClick()
@@ -190,20 +190,20 @@ Partial Public NotInheritable Class OutputFrm
             Menu_Window_OutputGallery.PerformClick()
 
          Case GetFirstButton().Name
-            ContactItem.PerformClick()
+            Menu_View_PageLayout.PerformClick()
 
          Case GetSecondButton().Name
-            AboutItem.PerformClick()
+            Menu_View_Normal.PerformClick()
 
       End Select
    End Sub
 
    Private Sub OnExpandButtonClick(ByVal pSender As Object, ByVal pEventArgs As EventArgs)
-      ExitMenuItem2.PerformClick()
+      Menu_View_ToolBar.PerformClick()
    End Sub
 
-   Private Sub OnOptionsButtonClick(ByVal pSender As Object, ByVal pEventArgs As EventArgs)
-      GetSixthMenuItem().PerformClick()
+   Private Sub OnAutoAddToGalleryClick(ByVal pSender As Object, ByVal pEventArgs As EventArgs)
+      GetAutoAddToGalleryMenuItem().PerformClick()
    End Sub
 
    Private Sub SyncCheckBoxes()
@@ -216,9 +216,9 @@ Partial Public NotInheritable Class OutputFrm
          ' Both hosts are updated, this form included, so the checkboxes and menu checks stay
          ' equal to ShowGrid.
          ReportSettings.OutputHost.ShowGridCheckBox.Checked = ReportSettings.ShowGrid
-         ReportSettings.OutputHost.GetSixthMenuItem().Checked = ReportSettings.ShowGrid
+         ReportSettings.OutputHost.GetAutoAddToGalleryMenuItem().Checked = ReportSettings.ShowGrid
          ReportSettings.EditorHost.ShowGridCheckBox.Checked = ReportSettings.ShowGrid
-         ReportSettings.EditorHost.GetSixthMenuItem().Checked = ReportSettings.ShowGrid
+         ReportSettings.EditorHost.GetAutoAddToGalleryMenuItem().Checked = ReportSettings.ShowGrid
          ReportSettings.IsSyncing = False
       End If
 
@@ -240,7 +240,7 @@ Partial Public NotInheritable Class OutputFrm
 
       _isPageChanging = pExpanded
       MainPanel.Visible = pExpanded
-      ExitMenuItem2.Checked = pExpanded
+      Menu_View_ToolBar.Checked = pExpanded
 
       If pExpanded Then
          DpiScaler.ResizeFontPanel(MainPanel)
@@ -254,7 +254,7 @@ Partial Public NotInheritable Class OutputFrm
 
 
       'now change tooltip
-      ToolTipHelper.WriteInstruction(HintToolTip, CollapseButton, If(pExpanded, StringTable.GetString(327484), StringTable.GetString(327449)))
+      ToolTipHelper.SetToolTip(HintToolTip, CollapseButton, If(pExpanded, StringTable.GetString(327484), StringTable.GetString(327449)))
 
    End Sub
 
@@ -279,9 +279,9 @@ Partial Public NotInheritable Class OutputFrm
       ' separator show only while it is displayed.
       ResetButton.Visible = Not pDisplay
       LogoPictureBox.Visible = Not pDisplay
-      PrintMenuItem.Checked = pDisplay
-      GetThirdMenuItem().Visible = pDisplay
-      GetFourthMenuItem().Visible = pDisplay
+      Menu_View_NavPane.Checked = pDisplay
+      GetExpandTreeviewMenuItem().Visible = pDisplay
+      GetCollapseTreeviewMenuItem().Visible = pDisplay
       GetWindowSeparatorFour().Visible = pDisplay
 
 
@@ -316,7 +316,7 @@ Partial Public NotInheritable Class OutputFrm
       NavigationPanel.Visible = pOn
       FooterPanel2.Visible = pOn
       _isScrolling = pOn
-      UpdateItem.Checked = pOn
+      Menu_View_StatusBar.Checked = pOn
 
    End Sub
 

@@ -17,28 +17,28 @@ Partial Public Class OutputFrm
     Private Sub SetTreeVisible(ByVal d As Boolean)
         RulerBar.Visible = d
         _isRefreshing = d
-        CheckItem.Checked = d
+        Menu_View_HorizontalRuler.Checked = d
     End Sub
 
 
     ''' <summary>
-    ''' _isPrinting is true only while Ctrl is held. OnCtrlZoomChanged uses it to tell a Ctrl-driven
+    ''' _isCtrlHeld is true only while Ctrl is held. OnCtrlZoomChanged uses it to tell a Ctrl-driven
     ''' zoom inside the text control from zoom changes made by this form.
     ''' </summary>
     Private Sub OnCtrlKeyDown(ByVal d As Object, ByVal e As KeyEventArgs) Handles textControl1.KeyDown
-        If e.KeyCode = Keys.ControlKey Then _isPrinting = True
+        If e.KeyCode = Keys.ControlKey Then _isCtrlHeld = True
     End Sub
 
 
     Private Sub OnCtrlKeyUp(ByVal d As Object, ByVal e As KeyEventArgs) Handles textControl1.KeyUp
-        If e.KeyCode = Keys.ControlKey Then _isPrinting = False
+        If e.KeyCode = Keys.ControlKey Then _isCtrlHeld = False
     End Sub
 
 
     Private Sub OnCtrlZoomChanged(ByVal d As Object, ByVal e As EventArgs) Handles textControl1.Zoomed
         ' A zoom made in the control with Ctrl held drops any fit mode, since the page no longer
         ' fits. It then copies the new factor to the slider and the combo box.
-        If _isPrinting = True Then
+        If _isCtrlHeld = True Then
             If PageFit <> _PageFit.Normal Then
                 SetPageFitState(_PageFit.Normal, False)
             End If
@@ -381,10 +381,10 @@ Partial Public Class OutputFrm
             Case _PageView.PageLayout
                 textControl1.ViewMode = TXTextControl.ViewMode.PageView
                 ZoomInButton.Visible = True
-                GetFirstMenuItem().Visible = True
+                GetFitToWidthHeightMenuItem().Visible = True
                 GetFourthPanel().Visible = True
-                ExportMenuItem.Visible = True
-                ImportMenuItem.Visible = True
+                Menu_View_PrevPage.Visible = True
+                Menu_View_NextPage.Visible = True
                 ContactSeparator.Visible = True
                 ' The divisors used by the fit modes in ApplyPageFitZoom are passed here along
                 ' with the view mode.
@@ -396,10 +396,10 @@ Partial Public Class OutputFrm
             Case _PageView.Continuous
                 textControl1.ViewMode = TXTextControl.ViewMode.Normal
                 ZoomInButton.Visible = False
-                GetFirstMenuItem().Visible = False
+                GetFitToWidthHeightMenuItem().Visible = False
                 GetFourthPanel().Visible = False
-                ExportMenuItem.Visible = False
-                ImportMenuItem.Visible = False
+                Menu_View_PrevPage.Visible = False
+                Menu_View_NextPage.Visible = False
                 ContactSeparator.Visible = False
                 ReportPrinter.CalculateMargins(CInt(ViewMode), WidthDivide, HeightDivide)
                 ' Continuous view gets a 20-pixel left padding; page layout has none.

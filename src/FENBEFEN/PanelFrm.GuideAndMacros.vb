@@ -43,7 +43,7 @@ Partial Public NotInheritable Class PanelFrm
                 GetGreenButton().BackColor = Color.Transparent
                 GetGreenButton().ForeColor = Color.White
                 GetAboutMenu().BackColor = menuColor
-                GetWindowMenu().BackColor = menuColor
+                GetRunMenu().BackColor = menuColor
                 GetButtonOrangeB2().Enabled = False
                 GetButtonOrangeC2().Enabled = False
                 Menu_Help_GuideMe_Start.Text = StringTable.GetString(341028)
@@ -102,7 +102,7 @@ Partial Public NotInheritable Class PanelFrm
             GetButtonOrangeB2().Enabled = False
             GetGreenButton().ForeColor = Color.Yellow
             GetAboutMenu().BackColor = _guideSession.ActiveMenuColor
-            GetWindowMenu().BackColor = _guideSession.ActiveMenuColor
+            GetRunMenu().BackColor = _guideSession.ActiveMenuColor
             Dim bFocus As Boolean
             Menu_Help_GuideMe_Forward.Enabled = False
             bFocus = GetGreenButton().Focus()
@@ -115,7 +115,7 @@ Partial Public NotInheritable Class PanelFrm
         Else
             GetGreenButton().ForeColor = Color.White
             GetAboutMenu().BackColor = menuColor
-            GetWindowMenu().BackColor = menuColor
+            GetRunMenu().BackColor = menuColor
             GetButtonOrangeB2().Enabled = True
             Menu_Help_GuideMe_Forward.Enabled = True
         End If

@@ -25,7 +25,7 @@ Partial Public NotInheritable Class PanelFrm
             Case Menu_Help_GuideMe_Backward.Name
                 ApplyGuideCommand(StringTable.GetString(338987))
             Case Menu_Help_LoadExample.Name
-                GetMenuItemTwo().PerformClick()
+                GetLoadExampleMenu().PerformClick()
             Case Menu_Help_ThisProc.Name
                 HelpLauncher.ShowRecordHelp(ProcIdNum, HelpLauncher.DisplayMode.Plain)
             Case Menu_Help_Videos_ThisProcVideo.Name
@@ -35,13 +35,13 @@ Partial Public NotInheritable Class PanelFrm
         End Select
     End Sub
 
-    Private Sub OnFirstActionClick(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnToggleVisibilityClick(ByVal sender As Object, ByVal e As EventArgs)
         ToggleVisibility()
     End Sub
     Private Sub OnToggleOptionClick(ByVal sender As Object, ByVal e As EventArgs)
         ToggleOptionFlag()
     End Sub
-    Private Sub OnSecondActionClick(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnToggleCollapseClick(ByVal sender As Object, ByVal e As EventArgs)
         ToggleCollapse()
     End Sub
     Private Sub OnNoOpClick(ByVal sender As Object, ByVal e As EventArgs)
@@ -53,10 +53,10 @@ Partial Public NotInheritable Class PanelFrm
     ''' <summary>
     ''' MenuActive stays True from when the menu strip is activated until it is deactivated.
     ''' </summary>
-    Private Sub OnEnableFlagClick(ByVal sender As Object, ByVal e As EventArgs) Handles MenuStrip1.MenuActivate
+    Private Sub OnMenuStripActivate(ByVal sender As Object, ByVal e As EventArgs) Handles MenuStrip1.MenuActivate
         ToolTipHelper.MenuActive = True
     End Sub
-    Private Sub OnDisableFlagClick(ByVal sender As Object, ByVal e As EventArgs) Handles MenuStrip1.MenuDeactivate
+    Private Sub OnMenuStripDeactivate(ByVal sender As Object, ByVal e As EventArgs) Handles MenuStrip1.MenuDeactivate
         ToolTipHelper.MenuActive = False
     End Sub
 
@@ -141,7 +141,7 @@ Partial Public NotInheritable Class PanelFrm
         'Refresh the lists in the panels
         ButtonMetrics.FillPanelControls(ControlDefs, NumFields, Me)
 
-        NoteWriter.AppendText(RichTextBox_Notes, StringTable.GetString(336857) & ValueFormatter.FormatNotes(cTmpProcID, False) & StringTable.GetString(336876))
+        NoteWriter.AppendText(RichTextBox_Notes, StringTable.GetString(336857) & ValueFormatter.Quote(cTmpProcID, False) & StringTable.GetString(336876))
         TempID = ""
         Cursor.Current = Cursors.Default
         If ReportSettings.DocumentInfo.LicenseNumber <> 0 Then
@@ -225,7 +225,7 @@ Partial Public NotInheritable Class PanelFrm
                 Case GetGreenButton().Name
                     GetAboutMenu().PerformClick()
                 Case GetRedButton().Name
-                    GetMenuItemOne().PerformClick()
+                    GetAbortMenu().PerformClick()
                 Case GetSaveButton().Name
                     GetEditMenu().PerformClick()
                 Case GetOpenButton().Name

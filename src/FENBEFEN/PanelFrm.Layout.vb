@@ -152,8 +152,8 @@ Partial Public NotInheritable Class PanelFrm
                     ' PanelNum counts from zero while CurrTab counts from one. Only a VarID 100
                     ' field on this tab sets Columns, which is the cutoff that fields must exceed
                     ' in VarTop to be laid out.
-                    If ControlDefs(CurrPanel).PanelNum + 1 = CurrTab AndAlso ControlDefs(CurrPanel).VarID = 100 Then
-                        ButtonCalc.Columns = ButtonCalc.CalculateWidth(Enums._ButtonType.SolveForList_100, 0, 0, ControlDefs(CurrPanel).CallingVariableName, True)
+                    If ControlDefs(CurrPanel).PanelNum + 1 = CurrTab AndAlso ControlDefs(CurrPanel).ControlType = 100 Then
+                        ButtonCalc.Columns = ButtonCalc.CalculateWidth(Enums._ButtonType.SolveForList_100, 0, 0, ControlDefs(CurrPanel).MeasuredSize, True)
                     End If
                 Next
 
@@ -188,34 +188,34 @@ Partial Public NotInheritable Class PanelFrm
 
                 For CurrPanel = 1 To NumObjects
                     With ControlDefs(LevelIndex(CurrPanel))
-                        If .VarIndex <> -1 Then
-                            LastButtonType = CType(.VarID, Enums._ButtonType)
+                        If .State <> -1 Then
+                            LastButtonType = CType(.ControlType, Enums._ButtonType)
 
                             Select Case LastButtonType
                                 Case Enums._ButtonType.HeadingPanel_36
                                     ' The substituted sub-heading type is used only for the
                                     ' position calculation. SetControlTop still gets the original
                                     ' VarID.
-                                    If InStr(.VarHint, StringTable.GetString(336927)) Then LastButtonType = Enums._ButtonType.SubHeadingPanel_26
+                                    If InStr(.Caption, StringTable.GetString(336927)) Then LastButtonType = Enums._ButtonType.SubHeadingPanel_26
                             End Select
 
-                            ' A vertical spacer passes VarValue as its size and forces ShowBorders
+                            ' A vertical spacer passes VarValue as its size and forces StartsNewRow
                             ' on before the calculation.
                             If LastButtonType = Enums._ButtonType.VertSpacer_28 Then
-                                ButtonCalc.ShowBorders = True
+                                ButtonCalc.StartsNewRow = True
                                 ObjTop = ButtonCalc.CalculateWidth(LastButtonType, 0, CInt(.VarValue(0)), 0, False)
                             Else
-                                ObjTop = ButtonCalc.CalculateWidth(LastButtonType, 0, 0, .CallingVariableName, True)
+                                ObjTop = ButtonCalc.CalculateWidth(LastButtonType, 0, 0, .MeasuredSize, True)
                             End If
 
                             ' Fields with VarID 100 are only used to set Columns above and are
                             ' never positioned here.
-                            If .VarID <> 100 Then
+                            If .ControlType <> 100 Then
                                 ' AutoScrollPosition.Y is zero or negative once the panel is
                                 ' scrolled. Adding it turns the layout position into the control's
                                 ' client Top.
                                 ObjTop += LayoutPanel1(CurrTab).AutoScrollPosition.Y
-                                Call SetControlTop(CType(.VarID, Enums._ButtonType), LevelIndex(CurrPanel), ObjTop, .VarHint)
+                                Call SetControlTop(CType(.ControlType, Enums._ButtonType), LevelIndex(CurrPanel), ObjTop, .Caption)
                             End If
 
 
@@ -228,7 +228,7 @@ Partial Public NotInheritable Class PanelFrm
                                 ' NextID becomes the first later field with a VarIndex other than
                                 ' -1.
                                 For j = CurrPanel + 1 To NumObjects
-                                    If ControlDefs(LevelIndex(j)).VarIndex <> -1 Then
+                                    If ControlDefs(LevelIndex(j)).State <> -1 Then
                                         NextID = LevelIndex(j)
                                         Exit For
                                     End If
@@ -245,16 +245,16 @@ Partial Public NotInheritable Class PanelFrm
                                 Next j
 
                                 ' Objects whose tops are less than 5 apart count as one row.
-                                ' Borders are turned off unless the next object is bulleted or a
+                                ' StartsNewRow is cleared unless the next object is bulleted or a
                                 ' spacer.
                                 If TopLoc(LevelIndex(CurrPanel)) < TopLoc(NextID) + 5 And TopLoc(LevelIndex(CurrPanel)) > TopLoc(NextID) - 5 Then
-                                    Select Case ButtonCalc.KindFor(CType(ControlDefs(NextID).VarID, Enums._ButtonType))
+                                    Select Case ButtonCalc.KindFor(CType(ControlDefs(NextID).ControlType, Enums._ButtonType))
                                         Case ButtonMetrics.ButtonCategory.Bulleted, ButtonMetrics.ButtonCategory.Spacer
                                         Case Else
-                                            ButtonCalc.ShowBorders = False
+                                            ButtonCalc.StartsNewRow = False
                                     End Select
                                 Else
-                                    ButtonCalc.ShowBorders = True
+                                    ButtonCalc.StartsNewRow = True
                                 End If
                             End If
                         End If
@@ -286,9 +286,9 @@ Partial Public NotInheritable Class PanelFrm
         ButBottom = NextBtnTop - ButtonTopAdj - 1
         'Select the type of button
         If UseDpiScaling Then
-            SBoxTop = DpiScaler.FrmHun(SBoxTop)
-            BoxBottom = DpiScaler.FrmHun(BoxBottom)
-            ButBottom = DpiScaler.FrmHun(ButBottom)
+            SBoxTop = DpiScaler.ScaleY(SBoxTop)
+            BoxBottom = DpiScaler.ScaleY(BoxBottom)
+            ButBottom = DpiScaler.ScaleY(ButBottom)
         End If
         Select Case ButtonTypeN
             Case Enums._ButtonType.TextBoxVarsMultiLine_0, Enums._ButtonType.TextBoxSingleVar_5, Enums._ButtonType.TextBoxSingleVar_13, Enums._ButtonType.TextBoxVarsMultiLine_30, Enums._ButtonType.TextBoxSingleVar_31, Enums._ButtonType.TextBoxSingleVarOutput_49, Enums._ButtonType.TextBoxVarsMultiLineOutput_99
@@ -302,15 +302,15 @@ Partial Public NotInheritable Class PanelFrm
                 ObjHeight = NextBtnTop - ButtonTopAdj '3
                 ' The list top is scaled only under UseDpiScaling, but the button gaps are always
                 ' scaled.
-                If UseDpiScaling Then ObjHeight = DpiScaler.FrmHun(ObjHeight)
+                If UseDpiScaling Then ObjHeight = DpiScaler.ScaleY(ObjHeight)
                 CheckedListbox1(CurrPanel).Top = ObjHeight
-                Button1(CurrPanel).Top = CheckedListbox1(CurrPanel).Top - DpiScaler.FrmHun(1)
-                Button2(CurrPanel).Top = Button1(CurrPanel).Bottom + DpiScaler.FrmHun(2)
+                Button1(CurrPanel).Top = CheckedListbox1(CurrPanel).Top - DpiScaler.ScaleY(1)
+                Button2(CurrPanel).Top = Button1(CurrPanel).Bottom + DpiScaler.ScaleY(2)
                 ' Button3 and Button4 are stacked so the pair ends at the list's bottom. Button3
                 ' sits two of its own heights plus one scaled unit above that bottom, and Button4
                 ' starts two units below Button3.
-                Button3(CurrPanel).Top = CheckedListbox1(CurrPanel).Bottom - 2 * Button3(CurrPanel).Height - DpiScaler.FrmHun(1)
-                Button4(CurrPanel).Top = Button3(CurrPanel).Bottom + DpiScaler.FrmHun(2)
+                Button3(CurrPanel).Top = CheckedListbox1(CurrPanel).Bottom - 2 * Button3(CurrPanel).Height - DpiScaler.ScaleY(1)
+                Button4(CurrPanel).Top = Button3(CurrPanel).Bottom + DpiScaler.ScaleY(2)
 
             Case Enums._ButtonType.TextBox_3, Enums._ButtonType.Spin_7, Enums._ButtonType.TextBoxScroll_33
                 Textbox1(CurrPanel).Top = BoxBottom
@@ -322,7 +322,7 @@ Partial Public NotInheritable Class PanelFrm
                 SpreadsheetPanel(CurrPanel).Top = BoxBottom
                 ' The button goes below the panel's Bottom, so the panel's height must already be
                 ' final.
-                Button1(CurrPanel).Top = SpreadsheetPanel(CurrPanel).Bottom + DpiScaler.FrmHun(3)
+                Button1(CurrPanel).Top = SpreadsheetPanel(CurrPanel).Bottom + DpiScaler.ScaleY(3)
 
             Case Enums._ButtonType.TextBox_15
                 Textbox1(CurrPanel).Top = SBoxTop
@@ -361,14 +361,14 @@ Partial Public NotInheritable Class PanelFrm
 
             Case Enums._ButtonType.CheckBoxPicButton_14, Enums._ButtonType.CheckBoxPicButton_21
                 ObjHeight = NextBtnTop + 20
-                If UseDpiScaling Then ObjHeight = DpiScaler.FrmHun(ObjHeight)
+                If UseDpiScaling Then ObjHeight = DpiScaler.ScaleY(ObjHeight)
                 Checkbox1(CurrPanel).Top = SBoxTop
                 Picturebox1(CurrPanel).Top = ObjHeight
                 Button1(CurrPanel).Top = ObjHeight
 
             Case Enums._ButtonType.PicBoxSymbols_16, Enums._ButtonType.PicBoxAxis_18, Enums._ButtonType.PicBoxTickGrid_19, Enums._ButtonType.PicBoxSingleColor_20, Enums._ButtonType.PicBoxLines_23, Enums._ButtonType.PicBoxButton_Blend_39
                 ObjHeight = NextBtnTop + 20
-                If UseDpiScaling Then ObjHeight = DpiScaler.FrmHun(ObjHeight)
+                If UseDpiScaling Then ObjHeight = DpiScaler.ScaleY(ObjHeight)
                 Picturebox1(CurrPanel).Top = ObjHeight
                 Button1(CurrPanel).Top = ObjHeight
 
@@ -400,30 +400,30 @@ Partial Public NotInheritable Class PanelFrm
 
             Case Enums._ButtonType.ButtonAction_97
                 ObjHeight = NextBtnTop - 4
-                If UseDpiScaling Then ObjHeight = DpiScaler.FrmHun(ObjHeight)
+                If UseDpiScaling Then ObjHeight = DpiScaler.ScaleY(ObjHeight)
                 Button1(CurrPanel).Top = ObjHeight
 
             Case Enums._ButtonType.RadioButton_25
                 ObjHeight = NextBtnTop - 2
-                If UseDpiScaling Then ObjHeight = DpiScaler.FrmHun(ObjHeight)
+                If UseDpiScaling Then ObjHeight = DpiScaler.ScaleY(ObjHeight)
                 RadioButton1(CurrPanel).Top = ObjHeight
 
             Case Enums._ButtonType.TextBoxDataBaseName_32
                 ObjHeight = NextBtnTop - 1
-                If UseDpiScaling Then ObjHeight = DpiScaler.FrmHun(ObjHeight)
+                If UseDpiScaling Then ObjHeight = DpiScaler.ScaleY(ObjHeight)
                 Textbox1(CurrPanel).Top = SBoxTop
                 Button1(CurrPanel).Top = ObjHeight
 
             Case Enums._ButtonType.PicBoxSingleColorNoButton_34, Enums._ButtonType.PicBoxLines_35
                 ObjHeight = NextBtnTop + 20
-                If UseDpiScaling Then ObjHeight = DpiScaler.FrmHun(ObjHeight)
+                If UseDpiScaling Then ObjHeight = DpiScaler.ScaleY(ObjHeight)
                 Picturebox1(CurrPanel).Top = ObjHeight
             Case Enums._ButtonType.HeadingPanel_36
                 ' A hint containing this string moves HeadingPanel1, 8 units higher. Otherwise
                 ' HeadingPanel2 is placed at SBoxTop.
                 If InStr(TextStr, StringTable.GetString(336934)) Then
                     ObjHeight = NextBtnTop - 4 - 4
-                    If UseDpiScaling Then ObjHeight = DpiScaler.FrmHun(ObjHeight)
+                    If UseDpiScaling Then ObjHeight = DpiScaler.ScaleY(ObjHeight)
                     HeadingPanel1(CurrPanel).Top = ObjHeight
                 Else
                     HeadingPanel2(CurrPanel).Top = SBoxTop
@@ -431,7 +431,7 @@ Partial Public NotInheritable Class PanelFrm
 
             Case Enums._ButtonType.Line_51
                 ObjHeight = NextBtnTop - 4 - 4
-                If UseDpiScaling Then ObjHeight = DpiScaler.FrmHun(ObjHeight)
+                If UseDpiScaling Then ObjHeight = DpiScaler.ScaleY(ObjHeight)
                 HeadingPanel1(CurrPanel).Top = ObjHeight
             Case Enums._ButtonType.OldShape_37 ' use 'OldShape_37' to blank out unused buttons
 
@@ -440,8 +440,8 @@ Partial Public NotInheritable Class PanelFrm
                 ObjHeight = NextBtnTop + 18
                 ObjHeight2 = NextBtnTop + 52
                 If UseDpiScaling Then
-                    ObjHeight = DpiScaler.FrmHun(ObjHeight)
-                    ObjHeight2 = DpiScaler.FrmHun(ObjHeight2)
+                    ObjHeight = DpiScaler.ScaleY(ObjHeight)
+                    ObjHeight2 = DpiScaler.ScaleY(ObjHeight2)
                 End If
                 Checkbox1(CurrPanel).Top = SBoxTop
                 Picturebox1(CurrPanel).Top = ObjHeight

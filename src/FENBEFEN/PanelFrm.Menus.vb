@@ -57,9 +57,9 @@ Partial Public NotInheritable Class PanelFrm
 
             For Each mnuitem In .MenuStrip1.Items
 
-                ' Items named like the window menu are skipped. Only the non-recursive branch
-                ' changes the window menu.
-                If mnuitem.Name <> GetWindowMenu().Name Then
+                ' Items named like the Run menu are skipped. Only the non-recursive branch
+                ' changes the Run menu.
+                If mnuitem.Name <> GetRunMenu().Name Then
                     mnuitem.Enabled = DoEnable
                 End If
 
@@ -71,12 +71,12 @@ Partial Public NotInheritable Class PanelFrm
                 pnl.GetGreenButton().Enabled = DoEnable
                 pnl.GetRedButton().Enabled = Not DoEnable
                 pnl.GetAboutMenu().Visible = DoEnable
-                pnl.GetMenuItemOne().Visible = Not DoEnable
+                pnl.GetAbortMenu().Visible = Not DoEnable
                 pnl.GetAutoSaveSettingsMenu().Enabled = DoEnable
             Else
                 pnl.GetGreenButton().Enabled = DoEnable
                 pnl.GetRedButton().Enabled = DoEnable
-                pnl.GetWindowMenu().Enabled = DoEnable
+                pnl.GetRunMenu().Enabled = DoEnable
             End If
             pnl.GetButtonOrangeO().Enabled = DoEnable
             pnl.GetButtonOrangeN().Enabled = DoEnable
@@ -89,24 +89,24 @@ Partial Public NotInheritable Class PanelFrm
 
             If recursive = True Then
                 ' Procedures 72, 137, 138, 144, 139 and 200 are switched through the active
-                ' document's menus, not through a component panel. Any other selected procedure
+                ' document's windows, not through a component panel. Any other selected procedure
                 ' except this one gets its panel switched.
                 For n = 1 To ReportSettings.ProcCount
                     If ReportSettings.Procs(n).Option_CompSelected <> 0 Then
                         If n <> ProcIdNum Then
                             Select Case n
                                 Case 72
-                                    AppContext.ActiveDocument.ScatterPlotMenu().Enabled = DoEnable
+                                    AppContext.ActiveDocument.ProbCalcFrm().Enabled = DoEnable
                                 Case 137
-                                    AppContext.ActiveDocument.ScatterPlotMatrixMenu().Enabled = DoEnable
+                                    AppContext.ActiveDocument.SigmaFrm().Enabled = DoEnable
                                 Case 138
-                                    AppContext.ActiveDocument.BoxPlotMenu().Enabled = DoEnable
+                                    AppContext.ActiveDocument.ChiSquareFrm().Enabled = DoEnable
                                 Case 144
-                                    AppContext.ActiveDocument.DotPlotMenu().Enabled = DoEnable
+                                    AppContext.ActiveDocument.OddsRatioFrm().Enabled = DoEnable
                                 Case 139
-                                    AppContext.ActiveDocument.HistogramMenu().Enabled = DoEnable
+                                    AppContext.ActiveDocument.SurviveFrm().Enabled = DoEnable
                                 Case 200
-                                    AppContext.ActiveDocument.StandAloneGraphMenu().Enabled = DoEnable
+                                    AppContext.ActiveDocument.MacroFrm().Enabled = DoEnable
                                 Case Else
                                     SetEnabledState(ReportSettings.ComponentPanels(n), DoEnable, False)
                             End Select
@@ -135,11 +135,11 @@ Partial Public NotInheritable Class PanelFrm
 
         AddHandler GetEditMenu().Click, AddressOf MenuItem_Click
         AddHandler GetViewMenu().Click, AddressOf MenuItem_Click
-        AddHandler GetMenuItemTwo().Click, AddressOf MenuItem_Click
-        AddHandler GetToolsMenu().Click, AddressOf MenuItem_Click
+        AddHandler GetLoadExampleMenu().Click, AddressOf MenuItem_Click
+        AddHandler GetCloseMenu().Click, AddressOf MenuItem_Click
         AddHandler GetHelpMenu().Click, AddressOf MenuItem_Click
         AddHandler GetMenuEntry08().Click, AddressOf MenuItem_Click
-        AddHandler GetLastMenuItem().Click, AddressOf MenuItem_Click
+        AddHandler GetOptionsMenu().Click, AddressOf MenuItem_Click
         AddHandler GetExitMenu().Click, AddressOf MenuItem_Click
 
         ' Index 0 is left empty and items use 1 to 20. The Else branch of MenuItem_Click finds
@@ -158,15 +158,15 @@ Partial Public NotInheritable Class PanelFrm
         ButtonMetrics.PopulateButtons(m, s, ProcIdNum)
 
         AddHandler GetAboutMenu().Click, AddressOf OnRunClick
-        AddHandler GetMenuItemOne().Click, AddressOf OnRunClick
+        AddHandler GetAbortMenu().Click, AddressOf OnRunClick
 
-        AddHandler GetAutoSaveSettingsMenu().Click, AddressOf OnExecuteClick
+        AddHandler GetAutoSaveSettingsMenu().Click, AddressOf OnAutoSaveSettingsClick
         AddHandler Menu_File.DropDownOpening, AddressOf UpdateMenuChecks
         AddHandler GetMenuEntry14().Click, AddressOf OnToggleFlagClick
 
         ' The run handler is on both items. SetEnabledState shows this one only while the window
         ' is disabled.
-        GetMenuItemOne().Visible = False
+        GetAbortMenu().Visible = False
 
         ReDim Me.MnuWindow(16)
         MenuSetup.InitializeMenus(Me)
@@ -236,13 +236,13 @@ Partial Public NotInheritable Class PanelFrm
                         Me.SaveNotes(tfilename)
                     End If
                 End With
-            Case GetToolsMenu().Name
+            Case GetCloseMenu().Name
                 Me.Close()
-            Case GetLastMenuItem().Name
+            Case GetOptionsMenu().Name
                 Application.DoEvents()
                 Response = 1
 
-                ProgressReporter.LoadFormControls(Response, Me, AppContext.ActiveDocument.OptionsForm)
+                ProgressReporter.PlaceOptionsDialog(Response, Me, AppContext.ActiveDocument.OptionsForm)
                 Response = AppContext.ActiveDocument.OptionsForm.ShowDialog()
                 ' OptionsForm is disposed as soon as the modal dialog closes.
                 AppContext.ActiveDocument.OptionsForm.Dispose()
@@ -277,7 +277,7 @@ Partial Public NotInheritable Class PanelFrm
                                 ' The recall code is the procedure id plus 7000, so procedure 72
                                 ' gives 7072.
                                 Response = ProcIdNum + 7000
-                                CommandDispatcher.SaveRecallData(Response)
+                                CommandDispatcher.RecordCommand(Response)
                             End If
 
                         Else
@@ -294,7 +294,7 @@ Partial Public NotInheritable Class PanelFrm
                 ReportSettings.ToolBarControl = Math.Abs(ReportSettings.ToolBarControl - 1)
                 DpiScaler.WriteIniText(DpiScaler.ConfigStore.WriteText, StringTable.GetString(46966), StringTable.GetString(249467), ReportSettings.ToolBarControl.ToString, True)
 
-            Case GetMenuItemTwo().Name
+            Case GetLoadExampleMenu().Name
                 RecallForm = New ExampleLoadFrm(ProcIdNum)
 
                 If RecallForm.ShowDialog() = DialogResult.OK Then
@@ -335,7 +335,7 @@ Partial Public NotInheritable Class PanelFrm
 
     End Sub
 
-    Private Sub OnExecuteClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnAutoSaveSettingsClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         ToggleAutoSave()
 

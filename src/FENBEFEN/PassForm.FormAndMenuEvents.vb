@@ -118,7 +118,7 @@ Partial Public NotInheritable Class PassForm
         End If
         UpdateControlVisibility()
 
-        DpiScaler.SizeMain(ContentPanel)
+        DpiScaler.PANELFitTextInTextBox(ContentPanel)
         ContentPanel.Refresh()
         Panel2.Refresh()
     End Sub
@@ -143,8 +143,8 @@ Partial Public NotInheritable Class PassForm
         MainTopPnl.Refresh()
     End Sub
 
-    Private Sub HandlePanelResize(d As Object, e As EventArgs) Handles Me.Shown
-        DpiScaler.SizeMain(ContentPanel)
+    Private Sub HandleShown(d As Object, e As EventArgs) Handles Me.Shown
+        DpiScaler.PANELFitTextInTextBox(ContentPanel)
     End Sub
 
     Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal keyData As Keys) As Boolean
@@ -300,20 +300,20 @@ Partial Public NotInheritable Class PassForm
     Private Sub ShowOptionsDialog(ByVal sender As Object, ByVal e As EventArgs) Handles Menu_Home_Options.Click
         Application.DoEvents()
         Dim OptionType As Integer = 1
-        ProgressReporter.Initialize(OptionType, Me, AppContext.ActiveDocument.OptionsFrm)
+        ProgressReporter.PlaceOptionsDialog(OptionType, Me, AppContext.ActiveDocument.OptionsFrm)
 
         Dim dresult As DialogResult = AppContext.ActiveDocument.OptionsFrm.ShowDialog()
         ' The options form is disposed once its dialog closes.
         AppContext.ActiveDocument.OptionsFrm.Dispose()
     End Sub
 
-    Private Sub ResetBusyState(ByVal sender As Object, ByVal e As EventArgs) Handles Menu_Home_Exit.Click
+    Private Sub HandleExitClick(ByVal sender As Object, ByVal e As EventArgs) Handles Menu_Home_Exit.Click
         Application.DoEvents()
         _isInitialized = False
         ConfigLoader.ExitApp()
     End Sub
 
-    Private Sub HandleRefreshClick(ByVal sender As Object, ByVal e As EventArgs) Handles Menu_View_ToolBar.Click
+    Private Sub HandleToolBarClick(ByVal sender As Object, ByVal e As EventArgs) Handles Menu_View_ToolBar.Click
         Application.DoEvents()
         TogglePanel()
     End Sub
@@ -344,7 +344,7 @@ Partial Public NotInheritable Class PassForm
         TV1.CollapseAll()
     End Sub
 
-    Private Sub HandleReloadClick(d As Object, e As System.EventArgs)
+    Private Sub HandleTogglePanelClick(d As Object, e As System.EventArgs)
         TogglePanel()
     End Sub
 

@@ -88,20 +88,20 @@ Public NotInheritable Class QPcode
 
         ' These lists hold worksheet column numbers. The checks below require exactly one
         ' row-type, constraint-type and bound column.
-        SpecParser.ParseIndexList(1, OptionTable(15).ParagraphValues(0), ReportSettings.ActiveSkin, NumRowTypeVars, RowTypeVarNum, False, "")
-        SpecParser.ParseIndexList(1, OptionTable(1).ParagraphValues(0), ReportSettings.ActiveSkin, iNumVmin, iVarSoln, False, "")
-        SpecParser.ParseIndexList(1, OptionTable(2).ParagraphValues(0), ReportSettings.ActiveSkin, NumTypeVars, TypeVarNum, False, "")
-        SpecParser.ParseIndexList(1, OptionTable(3).ParagraphValues(0), ReportSettings.ActiveSkin, NumBoundVars, BoundVarNum, False, "")
-        SpecParser.ParseIndexList(0, OptionTable(24).ParagraphValues(0), ReportSettings.ActiveSkin, NumLabelVars, LabelVarNum, False, "")
+        SpecParser.ParseIndexList(1, OptionTable(15).ParagraphValues(0), ReportSettings.SheetColumnCount, NumRowTypeVars, RowTypeVarNum, False, "")
+        SpecParser.ParseIndexList(1, OptionTable(1).ParagraphValues(0), ReportSettings.SheetColumnCount, iNumVmin, iVarSoln, False, "")
+        SpecParser.ParseIndexList(1, OptionTable(2).ParagraphValues(0), ReportSettings.SheetColumnCount, NumTypeVars, TypeVarNum, False, "")
+        SpecParser.ParseIndexList(1, OptionTable(3).ParagraphValues(0), ReportSettings.SheetColumnCount, NumBoundVars, BoundVarNum, False, "")
+        SpecParser.ParseIndexList(0, OptionTable(24).ParagraphValues(0), ReportSettings.SheetColumnCount, NumLabelVars, LabelVarNum, False, "")
 
         ' MType selects which option holds the quadratic column list. It also sets how the matrix
         ' is scaled for the solver and for printing.
         MType = CInt(OptionTable(9).ParagraphValues(0))
         Select Case MType
             Case 0
-                SpecParser.ParseIndexList(1, OptionTable(4).ParagraphValues(0), ReportSettings.ActiveSkin, iNumMaxM, IntVar, False, "")
+                SpecParser.ParseIndexList(1, OptionTable(4).ParagraphValues(0), ReportSettings.SheetColumnCount, iNumMaxM, IntVar, False, "")
             Case 1
-                SpecParser.ParseIndexList(1, OptionTable(11).ParagraphValues(0), ReportSettings.ActiveSkin, iNumMaxM, IntVar, False, "")
+                SpecParser.ParseIndexList(1, OptionTable(11).ParagraphValues(0), ReportSettings.SheetColumnCount, iNumMaxM, IntVar, False, "")
         End Select
 
         Setup = CInt(OptionTable(23).ParagraphValues(0))
@@ -151,7 +151,7 @@ Public NotInheritable Class QPcode
 
         k = 1
         For iVar = 1 To nvarV
-            StrRow(iVar) = Trim(CellWriter.ComputeLimit(ObjOutTyp, 0, 0, iVarSoln(iVar)))
+            StrRow(iVar) = Trim(CellWriter.GetVariableName(ObjOutTyp, 0, 0, iVarSoln(iVar)))
             VariableInfos(iVar).VarNo = iVarSoln(iVar)
             If VariableInfos(iVar).VarNo > k Then k = VariableInfos(iVar).VarNo
         Next
@@ -170,7 +170,7 @@ Public NotInheritable Class QPcode
 
         k = 1
         For iLoop = 1 To iNumMaxM
-            QuadVarNames(iLoop) = Trim(CellWriter.ComputeLimit(ObjOutTyp, 0, 0, IntVar(iLoop)))
+            QuadVarNames(iLoop) = Trim(CellWriter.GetVariableName(ObjOutTyp, 0, 0, IntVar(iLoop)))
             FormatAssign(iLoop).VarNo = IntVar(iLoop)
             If FormatAssign(iLoop).VarNo > k Then k = FormatAssign(iLoop).VarNo
         Next
@@ -614,15 +614,15 @@ LabelContinue1:
                     Case 0
                         ReportPrinter.WriteSectionTitle(StringTable.GetString(1116242), 0, ReportSection)
                         ReportPrinter.WriteBlankLine(ReportSection)
-                        ReportPrinter.Invoke(StringTable.GetString(913449), 0, StringTable.GetString(1116329), 0, StringTable.GetString(1116352), 0, RowHeaders(0, 1), 0, RowHeaders(0, 2), 0, ReportSection)
-                        ReportPrinter.Invoke(StringTable.GetString(913449), 0, StringTable.GetString(1116367), 0, StringTable.GetString(1116390), 0, RowHeaders(1, 1), 0, RowHeaders(1, 2), 0, ReportSection)
-                        ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(821983), 0, StringTable.GetString(81888), 0, RowHeaders(2, 1), 0, RowHeaders(2, 2), 0, ReportSection)
+                        ReportPrinter.WriteRow(StringTable.GetString(913449), 0, StringTable.GetString(1116329), 0, StringTable.GetString(1116352), 0, RowHeaders(0, 1), 0, RowHeaders(0, 2), 0, ReportSection)
+                        ReportPrinter.WriteRow(StringTable.GetString(913449), 0, StringTable.GetString(1116367), 0, StringTable.GetString(1116390), 0, RowHeaders(1, 1), 0, RowHeaders(1, 2), 0, ReportSection)
+                        ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(821983), 0, StringTable.GetString(81888), 0, RowHeaders(2, 1), 0, RowHeaders(2, 2), 0, ReportSection)
                     Case 1
                         ReportPrinter.WriteSectionTitle(StringTable.GetString(1116405), 0, ReportSection)
                         ReportPrinter.WriteBlankLine(ReportSection)
-                        ReportPrinter.Invoke(StringTable.GetString(913449), 0, StringTable.GetString(1116329), 0, StringTable.GetString(1116352), 0, RowHeaders(0, 1), 0, RowHeaders(0, 2), 0, ReportSection)
-                        ReportPrinter.Invoke(StringTable.GetString(913449), 0, StringTable.GetString(1116367), 0, StringTable.GetString(1116390), 0, RowHeaders(1, 1), 0, RowHeaders(1, 2), 0, ReportSection)
-                        ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(821983), 0, StringTable.GetString(81903), 0, RowHeaders(2, 1), 0, RowHeaders(2, 2), 0, ReportSection)
+                        ReportPrinter.WriteRow(StringTable.GetString(913449), 0, StringTable.GetString(1116329), 0, StringTable.GetString(1116352), 0, RowHeaders(0, 1), 0, RowHeaders(0, 2), 0, ReportSection)
+                        ReportPrinter.WriteRow(StringTable.GetString(913449), 0, StringTable.GetString(1116367), 0, StringTable.GetString(1116390), 0, RowHeaders(1, 1), 0, RowHeaders(1, 2), 0, ReportSection)
+                        ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(821983), 0, StringTable.GetString(81903), 0, RowHeaders(2, 1), 0, RowHeaders(2, 2), 0, ReportSection)
                 End Select
                 ReportPrinter.ApplyFormatting(ReportSection, 0, 0)
 
@@ -650,7 +650,7 @@ LabelContinue1:
                 k = k + 1
                 cellValues(k) = ValueFormatter.FormatValue(MAT(MaxRcd).bVar(iRow), Labels(1))
             End If
-            ReportPrinter.Invoke(cellValues(1), 0, cellValues(2), 0, cellValues(3), 0, cellValues(4), 0, cellValues(5), 0, ReportSection)
+            ReportPrinter.WriteRow(cellValues(1), 0, cellValues(2), 0, cellValues(3), 0, cellValues(4), 0, cellValues(5), 0, ReportSection)
 
             ' A page break is added only when more rows follow, so none follows the last row.
             If rowsInSection >= ReportSettings.PageLayout.PageLimit And iRow < iNumVmin Then

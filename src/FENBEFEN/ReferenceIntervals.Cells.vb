@@ -162,11 +162,11 @@ Partial Public NotInheritable Class ReferenceIntervals
     ''' transformed tables), its break group (0 is every group) and the frequency variable.
     ''' </summary>
     Private Sub ApplyTitles()
-        Dim frequencyName As String = If(_valueInfo.VarNo > 0, CellWriter.ComputeLimit(_factorIndex, 0, 0, _valueInfo.VarNo), "")
+        Dim frequencyName As String = If(_valueInfo.VarNo > 0, CellWriter.GetVariableName(_factorIndex, 0, 0, _valueInfo.VarNo), "")
         For row As Integer = 1 To _rowCount
             With _factors2(row).Var
-                Dim title As String = CellWriter.ComputeLimit(_factorIndex, 0, 0, .VarNo)
-                Dim transformed As String = CellWriter.ComputeLimit(_factorIndex, .addconstant, .powertrans, .VarNo)
+                Dim title As String = CellWriter.GetVariableName(_factorIndex, 0, 0, .VarNo)
+                Dim transformed As String = CellWriter.GetVariableName(_factorIndex, .addconstant, .powertrans, .VarNo)
                 For column As Integer = 0 To _intervalCount
                     Dim level As String = If(column = 0, StringTable.GetString(553682), ColumnWriter.FormatLevels(column, _breakParameter, _factors, _cellMatrix, _factorIndex, _factorIndex))
                     With _cells(row, column)
@@ -185,7 +185,7 @@ Partial Public NotInheritable Class ReferenceIntervals
     ''' their bootstrap confidence limits, as computed (0) or back-transformed (1), and the
     ''' estimator's settings.
     ''' </summary>
-    Private Sub Calculate(ByVal printOption As Integer)
+    Private Sub WriteOneSidedRobustIntervals(ByVal printOption As Integer)
         If printOption = 1 And _mode2 = 0 Then Exit Sub
         BuildReport(_mode, printOption, 2)
         For _rowIndex = 1 To _rowCount
@@ -206,14 +206,14 @@ Partial Public NotInheritable Class ReferenceIntervals
                     _rowValues(1) = .NN
                 End With
                 For k As Integer = 0 To 2
-                    If printOption = 1 Then limits(k) = CellWriter.TransformValue(_factors2(_rowIndex).Var.powertrans, _factors2(_rowIndex).Var.addconstant, limits(k))
+                    If printOption = 1 Then limits(k) = CellWriter.InverseTransform(_factors2(_rowIndex).Var.powertrans, _factors2(_rowIndex).Var.addconstant, limits(k))
                     _rowValues(k + 2) = ValueFormatter.FormatValue(limits(k), _numberFormat)
                 Next k
                 If Len(_rowValues(0)) > _maxWidth Then
                     ReportPrinter.WriteCells(_rowValues(0), 0, _report)
-                    ReportPrinter.Invoke("", 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _report)
+                    ReportPrinter.WriteRow("", 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _report)
                 Else
-                    ReportPrinter.Invoke(_rowValues(0), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _report)
+                    ReportPrinter.WriteRow(_rowValues(0), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _report)
                 End If
             Next _columnIndex
         Next _rowIndex

@@ -95,7 +95,7 @@ Partial Public NotInheritable Class ReferenceIntervals
             If IsNumeric(_cellTypes(5).ParagraphValues(0)) Then
                 LimitValue = MathHelper.ToNumber(_cellTypes(5).ParagraphValues(0))
             End If
-            _dataSetName = CellWriter.ComputeLimit(-1, LimitValue, _cellTypes(4).ParagraphValues(0), 1)
+            _dataSetName = CellWriter.GetVariableName(-1, LimitValue, _cellTypes(4).ParagraphValues(0), 1)
         End If
 
         _valueInfo.VarNo = SpecParser.ReadFirstValue(0, _cellTypes(3).ParagraphValues(0))
@@ -199,7 +199,7 @@ Partial Public NotInheritable Class ReferenceIntervals
         _tableWidth = CInt(_cellTypes(18).ParagraphValues(0))
         _marginBottom = CInt(_cellTypes(19).ParagraphValues(0))
 
-        _pointSpec.MacroCount = CellWriter.CheckForMacroCnt()
+        _pointSpec.MacroCount = CellWriter.GetCount()
         ' The procedure exits before the notes and report are reset, so nothing is written. The
         ' cursor is restored here because Exit Sub skips Exit_Routine.
         If _pointSpec.MacroCount <= 0 Then
@@ -281,29 +281,29 @@ Partial Public NotInheritable Class ReferenceIntervals
             ' order shown.
             Case 0 'Both tails.
                 If _marginLeft <> 0 Then
-                    Compute(0)
-                    Compute(1)
+                    WriteTwoSidedParametricIntervals(0)
+                    WriteTwoSidedParametricIntervals(1)
                 End If
                 If _tableHeight <> 0 Then
-                    RunPass(0)
-                    RunPass(1)
+                    WriteTwoSidedNonparametricIntervals(0)
+                    WriteTwoSidedNonparametricIntervals(1)
                 End If
                 If _marginRight <> 0 Then
-                    ExportIntervals(0)
-                    ExportIntervals(1)
+                    WriteTwoSidedRobustIntervals(0)
+                    WriteTwoSidedRobustIntervals(1)
                 End If
             Case 1, 2 'One sided.
                 If _marginLeft <> 0 Then
-                    ComputeIntervals(0)
-                    ComputeIntervals(1)
+                    WriteOneSidedParametricIntervals(0)
+                    WriteOneSidedParametricIntervals(1)
                 End If
                 If _tableHeight <> 0 Then
                     WriteOneSidedNonparametricIntervals(0)
                     WriteOneSidedNonparametricIntervals(1)
                 End If
                 If _marginRight <> 0 Then
-                    Calculate(0)
-                    Calculate(1)
+                    WriteOneSidedRobustIntervals(0)
+                    WriteOneSidedRobustIntervals(1)
                 End If
         End Select
 
@@ -314,7 +314,7 @@ Partial Public NotInheritable Class ReferenceIntervals
         ' before the cells were stored.
         If _seedValue > 0 Then
             _report.FirstSectionTitle = 1
-            Call ReportPrinter.ResolveSettings(_seedValue, _footerText, 123, 122, 7, _gridLabels, _sectionCount, _titles, _rulers, _sectionLists, _report)
+            Call ReportPrinter.WritePictureSection(_seedValue, _footerText, 123, 122, 7, _gridLabels, _sectionCount, _titles, _rulers, _sectionLists, _report)
         End If
 
         Call ReportPrinter.ReserveSectionSlots(0, _sectionCount, _sectionLists, _titles)

@@ -100,17 +100,17 @@ Public NotInheritable Class TransAlgCode
                         Labels(iv) = StringTable.GetString(2549)
                     End If
                 Case Else
-                    Labels(iv) = IndexHelper.GetColumnName(MoreData - 1, 20, True)
+                    Labels(iv) = IndexHelper.GetDecimalFormat(MoreData - 1, 20, True)
             End Select
         Next
 
         ReDim LabelTable(23)
 
         'Read variable lists
-        SpecParser.ParseIndexList(1, OptionTable(21).ParagraphValues(0), ReportSettings.ActiveSkin, NumTypeVars, TypeVarList, False, "")
-        SpecParser.ParseIndexList(1, OptionTable(1).ParagraphValues(0), ReportSettings.ActiveSkin, ConstrNum, ConstrVarList, False, "")
-        SpecParser.ParseIndexList(1, OptionTable(4).ParagraphValues(0), ReportSettings.ActiveSkin, NumTotalVars, TotalVarList, False, "")
-        SpecParser.ParseIndexList(0, OptionTable(22).ParagraphValues(0), ReportSettings.ActiveSkin, NumLabelVars, LabelVarList, False, "")
+        SpecParser.ParseIndexList(1, OptionTable(21).ParagraphValues(0), ReportSettings.SheetColumnCount, NumTypeVars, TypeVarList, False, "")
+        SpecParser.ParseIndexList(1, OptionTable(1).ParagraphValues(0), ReportSettings.SheetColumnCount, ConstrNum, ConstrVarList, False, "")
+        SpecParser.ParseIndexList(1, OptionTable(4).ParagraphValues(0), ReportSettings.SheetColumnCount, NumTotalVars, TotalVarList, False, "")
+        SpecParser.ParseIndexList(0, OptionTable(22).ParagraphValues(0), ReportSettings.SheetColumnCount, NumLabelVars, LabelVarList, False, "")
 
         'Constants
         ObjectiveType = CInt(OptionTable(9).ParagraphValues(0))
@@ -148,7 +148,7 @@ Public NotInheritable Class TransAlgCode
             With VariableInfos(i)
                 .VarNo = ConstrVarList(iv)
                 If .VarNo > NumVars Then NumVars = .VarNo
-                CT6_VarNames(i) = Trim(CellWriter.ComputeLimit(DefaultDec, 0, 0, ConstrVarList(iv)))
+                CT6_VarNames(i) = Trim(CellWriter.GetVariableName(DefaultDec, 0, 0, ConstrVarList(iv)))
             End With
         Next
         i += 1
@@ -157,7 +157,7 @@ Public NotInheritable Class TransAlgCode
             .VarNo = TotalVarNum
             TotalNum = i
             If .VarNo > NumVars Then NumVars = .VarNo
-            CT6_VarNames(i) = Trim(CellWriter.ComputeLimit(DefaultDec, 0, 0, TotalVarNum))
+            CT6_VarNames(i) = Trim(CellWriter.GetVariableName(DefaultDec, 0, 0, TotalVarNum))
         End With
         i += 1
         CT6_VarType(i) = 10
@@ -165,7 +165,7 @@ Public NotInheritable Class TransAlgCode
             .VarNo = TypeVarNum
             TypeNum = i
             If .VarNo > NumVars Then NumVars = .VarNo
-            CT6_VarNames(i) = Trim(CellWriter.ComputeLimit(DefaultDec, 0, 0, TypeVarNum))
+            CT6_VarNames(i) = Trim(CellWriter.GetVariableName(DefaultDec, 0, 0, TypeVarNum))
             .InternalType = Enums._InternalType.Text
         End With
         i += 1
@@ -175,7 +175,7 @@ Public NotInheritable Class TransAlgCode
                 .VarNo = LabelVarNum
                 LabelNum = i
                 If .VarNo > NumVars Then NumVars = .VarNo
-                CT6_VarNames(i) = Trim(CellWriter.ComputeLimit(DefaultDec, 0, 0, .VarNo))
+                CT6_VarNames(i) = Trim(CellWriter.GetVariableName(DefaultDec, 0, 0, .VarNo))
                 .InternalType = Enums._InternalType.Text
             End With
         End If

@@ -81,13 +81,13 @@ Partial Friend NotInheritable Class AnalysisReport
 		Else
 			Alignment = 2
 		End If
-		SubtitleText = ValueFormatter.FormatLevel(Grids(27).ParagraphValues(0),Alignment)
-		XLabel = ValueFormatter.FormatLevel(Grids(28).ParagraphValues(0),Alignment)
-		NoteText = ValueFormatter.FormatLevel(Grids(29).ParagraphValues(0),Alignment)
-		FileName = ValueFormatter.FormatLevel(Grids(30).ParagraphValues(0),Alignment)
-		HeaderText = ValueFormatter.FormatLevel(Grids(31).ParagraphValues(0),Alignment)
-		FooterText = ValueFormatter.FormatLevel(Grids(32).ParagraphValues(0),Alignment)
-		YLabel = ValueFormatter.FormatLevel(Grids(44).ParagraphValues(0),Alignment)
+		SubtitleText = ValueFormatter.GetFormat(Grids(27).ParagraphValues(0),Alignment)
+		XLabel = ValueFormatter.GetFormat(Grids(28).ParagraphValues(0),Alignment)
+		NoteText = ValueFormatter.GetFormat(Grids(29).ParagraphValues(0),Alignment)
+		FileName = ValueFormatter.GetFormat(Grids(30).ParagraphValues(0),Alignment)
+		HeaderText = ValueFormatter.GetFormat(Grids(31).ParagraphValues(0),Alignment)
+		FooterText = ValueFormatter.GetFormat(Grids(32).ParagraphValues(0),Alignment)
+		YLabel = ValueFormatter.GetFormat(Grids(44).ParagraphValues(0),Alignment)
 
 
 		MinDepth = CInt(Grids(9).ParagraphValues(0))
@@ -208,9 +208,9 @@ Partial Friend NotInheritable Class AnalysisReport
 		Parameters2.ReportData.VLab(0) = StringTable.GetString(387269)
 		' The target and Z variables are reset before the labels and Readings below are built from
 		' Vars.
-		CellWriter.ResetFactor(Parameters2.ReportData.Vars(Parameters2.targetVarIndex))
+		CellWriter.PrepareFactor(Parameters2.ReportData.Vars(Parameters2.targetVarIndex))
 		For ItemIndex = 1 To Parameters2.numZVars
-			CellWriter.ResetFactor(Parameters2.ReportData.Vars(Parameters2.numYVars + ItemIndex))
+			CellWriter.PrepareFactor(Parameters2.ReportData.Vars(Parameters2.numYVars + ItemIndex))
 		Next ItemIndex
 
 		ReDim Readings(Parameters2.totalVars)
@@ -250,7 +250,7 @@ Partial Friend NotInheritable Class AnalysisReport
 		' and the order come from the panel.
 		Select Case Parameters2.ReportData.MaxOrder
 			Case 0,1,2,3,4
-				ModelInitializer.ReverseInModel(Parameters2.ReportData)
+				ModelInitializer.BuildDefaultModel(Parameters2.ReportData)
 			Case Else
 
 				Parameters2.ReportData.InModel = CStr(Grids(23).ParagraphValues(0))
@@ -273,7 +273,7 @@ Partial Friend NotInheritable Class AnalysisReport
 		Bucket = Grids(12).ParagraphValues(0)
 		SectionCount = Grids(20).ParagraphValues(0)
 
-		' These four settings also trigger CalculateAllSections, vTable, WriteSensitivitySpecificityPlot and vDRRSTable
+		' These four settings also trigger CalculateAllSections, WriteRocCurve, WriteSensitivitySpecificityPlot and WriteSensitivityPlusSpecificityPlot
 		' later, and the flag is set before data preparation.
 		If (CBool((Grids(5).ParagraphValues(0) = 1) Or _
 			  (Grids(128).ParagraphValues(0) = 1) Or _
@@ -463,7 +463,7 @@ Partial Friend NotInheritable Class AnalysisReport
 			ProcessExceptSkippedIndex()
 		End If
 
-		' Attempts is zeroed here, so the check before ResolveSettings sees only what later steps
+		' Attempts is zeroed here, so the check before WritePictureSection sees only what later steps
 		' add.
 		Attempts = 0
 
@@ -522,13 +522,13 @@ Partial Friend NotInheritable Class AnalysisReport
 			Next GroupCount
 		End If
 
-		If Grids(128).ParagraphValues(0) = 1 Then vTable()
+		If Grids(128).ParagraphValues(0) = 1 Then WriteRocCurve()
 		If Grids(138).ParagraphValues(0) = 1 Then WriteSensitivitySpecificityPlot()
-		If Grids(139).ParagraphValues(0) = 1 Then vDRRSTable()
+		If Grids(139).ParagraphValues(0) = 1 Then WriteSensitivityPlusSpecificityPlot()
 
 		If Attempts > 0 Then
 			HeTestKind.FirstSectionTitle = 1
-			ReportPrinter.ResolveSettings(Attempts,Rows(19),19,19,3,GroupNames,Segment,Rows,_rulers,Sections,HeTestKind)
+			ReportPrinter.WritePictureSection(Attempts,Rows(19),19,19,3,GroupNames,Segment,Rows,_rulers,Sections,HeTestKind)
 		End If
 
 		ReportPrinter.ReserveSectionSlots(Repetitions,Segment,Sections,Rows)

@@ -6,7 +6,7 @@ Namespace Reporting
             ' CInt rounds to the nearest integer, with halves going to even, so 2.5 becomes 2 and
             ' 3.5 becomes 4.
             Dim level As Integer = CInt(Grids(186).ParagraphValues(0))
-            Dim format As String = ValueFormatter.FormatLevel(level, Alignment)
+            Dim format As String = ValueFormatter.GetFormat(level, Alignment)
             ' The upper bound is GroupCount, giving indexes 0 to GroupCount; the loop below reads
             ' only 1 to GroupCount. When GroupCount is 0 the loop body never runs.
             Dim labels(Parameters2.GroupCount) As String
@@ -34,7 +34,7 @@ Namespace Reporting
             ' at GroupCount + 1 for any other member that reads it.
             For ColumnWidth = 1 To Parameters2.GroupCount
                 ' The response variable gets no heading or labels of its own.
-                If ColumnWidth <> Parameters2.ResponseVarIndex Then
+                If ColumnWidth <> Parameters2.RefGroup Then
                     ReportPrinter.ApplyFormatting(HeTestKind, 1, 1)
                     label = _rowLabels(ColumnWidth)
                     ReportPrinter.WriteCells(StringTable.GetString(1110240) & _
@@ -75,7 +75,7 @@ Namespace Reporting
             ' Same per-variable layout as ShowCoefficientLabels. Here a blank line separates the
             ' heading from Parameters2.CoefficientText.
             For ColumnWidth = 1 To Parameters2.GroupCount
-                If ColumnWidth <> Parameters2.ResponseVarIndex Then
+                If ColumnWidth <> Parameters2.RefGroup Then
                     ReportPrinter.ApplyFormatting(HeTestKind, 1, 1)
                     label = _rowLabels(ColumnWidth)
                     ReportPrinter.WriteCells(StringTable.GetString(1110240) & _

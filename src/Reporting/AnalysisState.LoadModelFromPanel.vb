@@ -134,7 +134,7 @@ Partial Friend NotInheritable Class AnalysisState
                             _labels(x1) = StringTable.GetString(949498)
                         End If
                     Case Else
-                        _labels(x1) = IndexHelper.FormatIndex(OutputWidth - 1, 20, True)
+                        _labels(x1) = IndexHelper.GetDecimalFormat(OutputWidth - 1, 20, True)
                 End Select
             End If
         Next
@@ -200,7 +200,7 @@ Partial Friend NotInheritable Class AnalysisState
             _model.Model.Vars(J) = CType(Factors(x3).Clone(), Factors.FactorType)
             _model.Model.Vars(J).Fixed = 2
             _model.Model.Vars(J).Var.InternalType = FENBEFEN.Enums._InternalType.TextOrNumeric
-            CellWriter.LoadFactorStats(_model.Model.Vars(J))
+            CellWriter.PrepareFactor(_model.Model.Vars(J))
         Next
 
         ' Factors is overwritten here, so every parsed factor must already have been cloned into
@@ -224,7 +224,7 @@ Partial Friend NotInheritable Class AnalysisState
         ' Only VarNo, VarName and VarLabel are set, which is all FormatFactor needs here to build
         ' the suffix.
         targetFactor.Var.VarNo = _targetVarNo
-        targetFactor.VarName = CellWriter.ComputeLimit(0, 0, 0, _targetVarNo)
+        targetFactor.VarName = CellWriter.GetVariableName(0, 0, 0, _targetVarNo)
         targetFactor.VarLabel = CellWriter.GetVarLabel(_targetVarNo)
         _suffix = ColumnWriter.FormatFactor(targetFactor, Level, 0)
 
@@ -241,7 +241,7 @@ Partial Friend NotInheritable Class AnalysisState
             _model.MeanIndex = J
             _model.MeanVarNo = Factors(1).Var.VarNo
             _model.MeanLabel = ColumnWriter.FormatFactor(Factors(1), Level, 0)
-            CellWriter.LoadFactorStats(_model.Model.Vars(J))
+            CellWriter.PrepareFactor(_model.Model.Vars(J))
 
             _model.PaneledMin = Trim(CStr(HeEntries(5).ParagraphValues(0)))
             _model.PaneledMax = Trim(CStr(HeEntries(6).ParagraphValues(0)))

@@ -24,7 +24,7 @@ Namespace Reporting
             ReportPrinter.ApplyFormatting(_sheet, 1, 1)
             ReportPrinter.WriteSection(StringTable.GetString(1299492) & ColumnWriter.FormatFactor(Factors2(1), Cell, 0), StringTable.GetString(1299492) & ColumnWriter.FormatFactor(Factors2(1), Cell, 0), 0, _sheet)
             ReportPrinter.ApplyFormatting(_sheet, 1, 1)
-            ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(922868), 0, "", 0, _sheet)
+            ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(922868), 0, "", 0, _sheet)
             ReportPrinter.WriteCells(StringTable.GetString(892919), 0, StringTable.GetString(804804), 0, StringTable.GetString(817308), 0, StringTable.GetString(1119113) & SubtitleText & StringTable.GetString(36888), 0, _sheet)
             ReportPrinter.ApplyFormatting(_sheet, 0, 0)
         End Sub
@@ -46,7 +46,7 @@ Namespace Reporting
             ReportPrinter.WriteBlankLine(_sheet)
         End Sub
 
-        Private Sub WriteHeaderRow()
+        Private Sub WriteOverallTestRow()
             If Attempt <> 0 Then
                 InputFormula = StringTable.GetString(193246)
             Else
@@ -60,10 +60,6 @@ Namespace Reporting
                 verdict = StringTable.GetString(1299760)
             End If
             ReportPrinter.WriteCells(StringTable.GetString(1299839) & InputFormula, 0, ValueFormatter.FormatValue(LinRegOptions.TestStatistic, AppraisalFormat.TestStats), _decimalPlaces, ValueFormatter.FormatValue(LinRegOptions.PValue, AppraisalFormat.PVals), _decimalPlaces, verdict, 0, _sheet)
-        End Sub
-
-        Private Sub WriteHeader()
-            WriteHeaderRow()
         End Sub
 
         Private Sub WriteDetailReport()
@@ -116,7 +112,7 @@ Namespace Reporting
                             ' Ratio of the group rate to the reference rate, e.g. 0.3 / 0.2 = 1.5.
                             Epsilon = Effect / ExpectedRatio
                             df1 = count
-                            ExpectedValue = NormalDistribution.ComputeRatio(Epsilon, df1, df2)
+                            ExpectedValue = NormalDistribution.FCdf(Epsilon, df1, df2)
                             ' The upper tail gives the p-value. A non-positive ratio gets p = 1,
                             ' so it is never significant.
                             If Epsilon > 0 Then
@@ -201,7 +197,7 @@ Namespace Reporting
                 statistic = numerator / correction
                 df2 = (SampleIndices(1) ^ 2 - 1) / (3 * sumTerm)
                 ' Upper-tail p-value of the statistic against df1 and df2.
-                pValue = 1 - NormalDistribution.ComputeRatio(statistic, df1, df2)
+                pValue = 1 - NormalDistribution.FCdf(statistic, df1, df2)
             Else
                 statistic = MissingValue
                 df2 = MissingValue

@@ -26,7 +26,7 @@ Namespace Reporting
             With _options
                 ReDim .Fmt(14), .FmtV(14)
                 For k = 1 To 14
-                    .Fmt(k) = ValueFormatter.FormatLevel(cells(formatCells(k)).Values(0), If(cells(211).Values(0) = 1, 0, 2))
+                    .Fmt(k) = ValueFormatter.GetFormat(cells(formatCells(k)).Values(0), If(cells(211).Values(0) = 1, 0, 2))
                     .FmtV(k) = CInt(Val(cells(formatCells(k)).Values(0)))
                 Next
                 .AlphaTests = MathHelper.ReadDouble(cells(207).Values(0))
@@ -57,7 +57,7 @@ Namespace Reporting
                 For k = 1 To .NumCXVars
                     .Mdl.Vars(.NumNXVars + k) = CType(.CVars(k).Clone(), Factors.FactorType)
                     .Mdl.Vars(.NumNXVars + k).Fixed = 2
-                    CellWriter.ApplyCategoricalOptions(.Mdl.Vars(.NumNXVars + k))
+                    CellWriter.PrepareFactor(.Mdl.Vars(.NumNXVars + k))
                 Next
                 .Mdl.Vars(.YPos) = CType(.YVars(1).Clone(), Factors.FactorType)
                 .Mdl.Vars(.YPos).Fixed = 1
@@ -111,7 +111,7 @@ Namespace Reporting
                     ElseIf .ErrorSpec = 0 Then
                         RegressionSolver.FitSubModel(_options, SubModel, _panel)
                         SubModel.Mdl = CType(.Mdl.Clone(), CategoryModels.MdlModelType)
-                        RegressionSolver.ComputeSubModelStatistics(_options, SubModel)
+                        RegressionSolver.CountSubModelCoefficients(_options, SubModel)
                         RegressionEngine2.SweepAndSolve(_options)
                         RegressionEngine2.ComputeFitStatistics(_options, _panel)
                     End If

@@ -12,7 +12,7 @@ Partial Module BoxPlotRendering
     ''' <summary>
     ''' Renders one box plot into the metafile named in BoxParm.SPL.MetaFileName. It
     ''' returns early when that metafile cannot be opened or when the worker reports cancellation.
-    ''' Either early return also skips the label finalization at the end, so FinalizeLayout runs
+    ''' Either early return also skips the label finalization at the end, so RestoreLabel runs
     ''' only after every ordered object has been drawn.
     ''' </summary>
     Public Sub DrawBoxPlot(ByRef BoxParm As BoxPlotInStructure, ByRef bp As BoxPlotStructure, ByRef Worker As System.ComponentModel.BackgroundWorker)
@@ -167,10 +167,10 @@ Partial Module BoxPlotRendering
                 Call AxisUtil.SyncAxes(bp.Axis(bp.Meta.HiGrp), bp.Axis(bp.Meta.LoNum))
                 Call AxisUtil.SyncAxes(bp.Axis(bp.Meta.LoGrp), bp.Axis(bp.Meta.HiNum))
 
-                Call AxisDrawer.CopyAxisParameters(bp.Meta.HiGrp, bp.Axis(bp.Meta.HiGrp))
-                Call AxisDrawer.CopyAxisParameters(bp.Meta.LoGrp, bp.Axis(bp.Meta.LoGrp))
-                Call AxisDrawer.CopyAxisParameters(bp.Meta.LoNum, bp.Axis(bp.Meta.LoNum))
-                Call AxisDrawer.CopyAxisParameters(bp.Meta.HiNum, bp.Axis(bp.Meta.HiNum))
+                Call AxisDrawer.InitializeAxis(bp.Meta.HiGrp, bp.Axis(bp.Meta.HiGrp))
+                Call AxisDrawer.InitializeAxis(bp.Meta.LoGrp, bp.Axis(bp.Meta.LoGrp))
+                Call AxisDrawer.InitializeAxis(bp.Meta.LoNum, bp.Axis(bp.Meta.LoNum))
+                Call AxisDrawer.InitializeAxis(bp.Meta.HiNum, bp.Axis(bp.Meta.HiNum))
 
                 bp.BD.NumGroups = MathHelper.Max(BoxParm.SPL.NumGroups, 1)
                 bp.BD.NumGrp1s = MathHelper.Max(BoxParm.SPL.NumGrp1s, 1)
@@ -235,8 +235,8 @@ Partial Module BoxPlotRendering
                 For z = 1 To BoxParm.SPL.NumRows
                     ' Rows with a frequency of zero or less are skipped entirely.
                     If BoxParm.XYData(z).F > 0 Then
-                        Call PlotWriter2.ProcessCellData(BoxParm.XYData(z).Grp1, MaxNumHoriz, Min2XData, Max2XData, XValue, OutOfAxisRange)
-                        Call PlotWriter2.ProcessCellData(BoxParm.XYData(z).Y, MaxNumVert, Min2YData, Max2YData, YValue, YOutOfRange)
+                        Call PlotWriter2.CheckValueOutOfRange(BoxParm.XYData(z).Grp1, MaxNumHoriz, Min2XData, Max2XData, XValue, OutOfAxisRange)
+                        Call PlotWriter2.CheckValueOutOfRange(BoxParm.XYData(z).Y, MaxNumVert, Min2YData, Max2YData, YValue, YOutOfRange)
                         ' Rows whose Y came back as the -1.7E+308 sentinel add no observations and
                         ' do not widen the X range.
                         If YValue <> Missing Then
@@ -282,17 +282,17 @@ Partial Module BoxPlotRendering
                                         Case _ProcDataInputType.HiLoBaseBoxX, _ProcDataInputType.HiLoBaseBoxY, _ProcDataInputType.HiLoBoxX, _ProcDataInputType.HiLoBoxY
                                             Select Case BoxParm.SPL.YErrorInputType
                                                 Case _UserErrorInputType.NoError
-                                                    Call PlotWriter2.ProcessCellData(BoxParm.XYData(z).ErrY.UserDelta, MaxNumVert, Min2YData, Max2YData, UserDelta, YOutOfRange)
+                                                    Call PlotWriter2.CheckValueOutOfRange(BoxParm.XYData(z).ErrY.UserDelta, MaxNumVert, Min2YData, Max2YData, UserDelta, YOutOfRange)
                                                     .ErrY.UserDelta = UserDelta
                                                 Case _UserErrorInputType.ConstantError
-                                                    Call PlotWriter2.ProcessCellData(BoxParm.XYData(z).ErrY.UserDelta, MaxNumVert, Min2YData, Max2YData, UserDelta, YOutOfRange)
+                                                    Call PlotWriter2.CheckValueOutOfRange(BoxParm.XYData(z).ErrY.UserDelta, MaxNumVert, Min2YData, Max2YData, UserDelta, YOutOfRange)
                                                     .ErrY.UserDelta = UserDelta
                                                 Case _UserErrorInputType.AbsoluteError
 
-                                                    Call PlotWriter2.ProcessCellData(BoxParm.XYData(z).ErrY.UserUpperBound, MaxNumVert, Min2YData, Max2YData, UserDelta, YOutOfRange)
+                                                    Call PlotWriter2.CheckValueOutOfRange(BoxParm.XYData(z).ErrY.UserUpperBound, MaxNumVert, Min2YData, Max2YData, UserDelta, YOutOfRange)
                                                     .ErrY.UserUpperBound = UserDelta
 
-                                                    Call PlotWriter2.ProcessCellData(BoxParm.XYData(z).ErrY.UserLowerBound, MaxNumVert, Min2YData, Max2YData, UserDelta, YOutOfRange)
+                                                    Call PlotWriter2.CheckValueOutOfRange(BoxParm.XYData(z).ErrY.UserLowerBound, MaxNumVert, Min2YData, Max2YData, UserDelta, YOutOfRange)
                                                     .ErrY.UserLowerBound = UserDelta
 
                                             End Select
@@ -442,8 +442,8 @@ Partial Module BoxPlotRendering
                 ReDim Preserve BoxData(CountY)
 
                 'AXIS CONVERSION
-                Call AxisDrawer.CopyBonesAxisToLines(bp.Axis(bp.Meta.LoGrp).Line.Active, bp.Axis(bp.Meta.LoGrp).Ref.Active, bp.Meta.ShowAxis(bp.Meta.LoNum), bp.Meta.ShowAxis(bp.Meta.HiNum))
-                Call AxisDrawer.CopyBonesAxisToLines(bp.Axis(bp.Meta.LoNum).Line.Active, bp.Axis(bp.Meta.LoNum).Ref.Active, bp.Meta.ShowAxis(bp.Meta.LoGrp), bp.Meta.ShowAxis(bp.Meta.HiGrp))
+                Call AxisDrawer.SetAxisVisibility(bp.Axis(bp.Meta.LoGrp).Line.Active, bp.Axis(bp.Meta.LoGrp).Ref.Active, bp.Meta.ShowAxis(bp.Meta.LoNum), bp.Meta.ShowAxis(bp.Meta.HiNum))
+                Call AxisDrawer.SetAxisVisibility(bp.Axis(bp.Meta.LoNum).Line.Active, bp.Axis(bp.Meta.LoNum).Ref.Active, bp.Meta.ShowAxis(bp.Meta.LoGrp), bp.Meta.ShowAxis(bp.Meta.HiGrp))
 
                 bp.PD.LogScale(aBoxLong) = bp.Axis(bp.Meta.HiGrp).Scale
                 bp.PD.LogScale(aBoxNum) = bp.Axis(bp.Meta.LoNum).Scale
@@ -489,13 +489,13 @@ Partial Module BoxPlotRendering
 #Region " Axis Scaling"
 
                 With bp
-                    Call PlotWriter2.FormatYAxis(.Axis(.Meta.LoNum))
-                    Call PlotWriter2.FormatYAxis(.Axis(.Meta.HiNum))
+                    Call PlotWriter2.ComputeAxisFormat(.Axis(.Meta.LoNum))
+                    Call PlotWriter2.ComputeAxisFormat(.Axis(.Meta.HiNum))
                 End With
 
                 Call SetupAxisScale(bp.NumFactors, bp.Axis(bp.Meta.HiGrp), BoxParm.SPL, g, False)
                 Call SetupAxisScale(bp.NumFactors, bp.Axis(bp.Meta.LoGrp), BoxParm.SPL, g, False)
-                ' These final ranges feed SizeStuff below.
+                ' These final ranges feed ComputeSlopeIntercept below.
                 bp.Meta.Max(aBoxLong) = bp.Axis(bp.Meta.HiGrp).Ref.Maximum
                 bp.Meta.Min(aBoxLong) = bp.Axis(bp.Meta.HiGrp).Ref.Minimum
                 bp.Meta.Max(aBoxNum) = bp.Axis(bp.Meta.LoNum).Ref.Maximum
@@ -552,7 +552,7 @@ Partial Module BoxPlotRendering
                     Call LegendDrawer.InitLegend(bp.BD.NumGrp2s, ShowLegendLines, bp.Legend)
                 End If
 
-                Call LegendDrawer.CopyLegendLabel(1, bp.Legend, g)
+                Call LegendDrawer.SetupLegend(1, bp.Legend, g)
                 Call DrawFormLegend(1, bp, g)
                 ' Entry is reallocated, and so cleared, between the two passes. Its size is the
                 ' count left by pass 1 plus 10 spare slots.
@@ -586,8 +586,8 @@ Partial Module BoxPlotRendering
                 ' The numeric range is mapped onto the pixel span between the two group axes, and
                 ' the group range onto the span between the numeric axes. Each call yields an
                 ' intercept and slope that are copied to both axes of the pair.
-                Call PlotMath.SizeStuff(bp.Meta.Min(aBoxNum), bp.Meta.Max(aBoxNum), MathHelper.GetDouble(bp.Meta.AxisLoc(bp.Meta.LoGrp), 0), MathHelper.GetDouble(bp.Meta.AxisLoc(bp.Meta.HiGrp), 0), bp.Meta.Intercept(aBoxNum), bp.Meta.Slope(aBoxNum))
-                Call PlotMath.SizeStuff(bp.Meta.Min(aBoxLong), bp.Meta.Max(aBoxLong), MathHelper.GetDouble(bp.Meta.AxisLoc(bp.Meta.LoNum), 0), MathHelper.GetDouble(bp.Meta.AxisLoc(bp.Meta.HiNum), 0), bp.Meta.Intercept(aBoxLong), bp.Meta.Slope(aBoxLong))
+                Call PlotMath.ComputeSlopeIntercept(bp.Meta.Min(aBoxNum), bp.Meta.Max(aBoxNum), MathHelper.GetDouble(bp.Meta.AxisLoc(bp.Meta.LoGrp), 0), MathHelper.GetDouble(bp.Meta.AxisLoc(bp.Meta.HiGrp), 0), bp.Meta.Intercept(aBoxNum), bp.Meta.Slope(aBoxNum))
+                Call PlotMath.ComputeSlopeIntercept(bp.Meta.Min(aBoxLong), bp.Meta.Max(aBoxLong), MathHelper.GetDouble(bp.Meta.AxisLoc(bp.Meta.LoNum), 0), MathHelper.GetDouble(bp.Meta.AxisLoc(bp.Meta.HiNum), 0), bp.Meta.Intercept(aBoxLong), bp.Meta.Slope(aBoxLong))
                 bp.Axis(bp.Meta.LoGrp).Intercept = bp.Meta.Intercept(aBoxLong)
                 bp.Axis(bp.Meta.LoGrp).Slope = bp.Meta.Slope(aBoxLong)
                 bp.Axis(bp.Meta.HiGrp).Intercept = bp.Meta.Intercept(aBoxLong)
@@ -604,10 +604,10 @@ Partial Module BoxPlotRendering
                     Exit Sub
                 End If
 
-                Call LineStyles.DrawFrame(-1, bp.Axis(bp.Meta.LoVert), bp.Meta, g)
-                Call LineStyles.DrawFrame(-1, bp.Axis(bp.Meta.HiVert), bp.Meta, g)
-                Call LineStyles.DrawFrame(-1, bp.Axis(bp.Meta.HiHort), bp.Meta, g)
-                Call LineStyles.DrawFrame(-1, bp.Axis(bp.Meta.LoHort), bp.Meta, g)
+                Call PlotShapeDrawer.DrawAxis(-1, bp.Axis(bp.Meta.LoVert), bp.Meta, g)
+                Call PlotShapeDrawer.DrawAxis(-1, bp.Axis(bp.Meta.HiVert), bp.Meta, g)
+                Call PlotShapeDrawer.DrawAxis(-1, bp.Axis(bp.Meta.HiHort), bp.Meta, g)
+                Call PlotShapeDrawer.DrawAxis(-1, bp.Axis(bp.Meta.LoHort), bp.Meta, g)
 
 #End Region
 #Region " Draw Objects In Order"
@@ -644,11 +644,11 @@ Partial Module BoxPlotRendering
                             ShowHortGrid = False
                             If bp.Axis(bp.Meta.HiHort).GridMajor.Active <> 0 Then ShowHortGrid = True
                             If bp.Axis(bp.Meta.HiHort).GridMinor.Active <> 0 Then ShowHortGrid = True
-                            If ShowHortGrid Then Call LineStyles.DrawFrame(2, bp.Axis(bp.Meta.HiHort), bp.Meta, g)
+                            If ShowHortGrid Then Call PlotShapeDrawer.DrawAxis(2, bp.Axis(bp.Meta.HiHort), bp.Meta, g)
                             If Not ShowHortGrid Then
                                 If bp.Axis(bp.Meta.LoHort).GridMajor.Active <> 0 Then ShowHortGrid = True
                                 If bp.Axis(bp.Meta.LoHort).GridMinor.Active <> 0 Then ShowHortGrid = True
-                                If ShowHortGrid Then Call LineStyles.DrawFrame(2, bp.Axis(bp.Meta.LoHort), bp.Meta, g)
+                                If ShowHortGrid Then Call PlotShapeDrawer.DrawAxis(2, bp.Axis(bp.Meta.LoHort), bp.Meta, g)
                             End If
                             Call LineStyles.DrawExtraLines(0, bp.Meta, bp.NumExtraLines, bp.ExtraLines, bp.ExtraLineAddEnds, bp.Axis(bp.Meta.LoVert), bp.Axis(bp.Meta.HiHort), g)
                         Case 3
@@ -657,16 +657,16 @@ Partial Module BoxPlotRendering
                             ShowVertGrid = False
                             If bp.Axis(bp.Meta.LoVert).GridMajor.Active <> 0 Then ShowVertGrid = True
                             If bp.Axis(bp.Meta.LoVert).GridMinor.Active <> 0 Then ShowVertGrid = True
-                            If ShowVertGrid Then Call LineStyles.DrawFrame(3, bp.Axis(bp.Meta.LoVert), bp.Meta, g)
+                            If ShowVertGrid Then Call PlotShapeDrawer.DrawAxis(3, bp.Axis(bp.Meta.LoVert), bp.Meta, g)
                             If Not ShowVertGrid Then
                                 If bp.Axis(bp.Meta.HiVert).GridMajor.Active <> 0 Then ShowVertGrid = True
                                 If bp.Axis(bp.Meta.HiVert).GridMinor.Active <> 0 Then ShowVertGrid = True
-                                If ShowVertGrid Then Call LineStyles.DrawFrame(3, bp.Axis(bp.Meta.HiVert), bp.Meta, g)
+                                If ShowVertGrid Then Call PlotShapeDrawer.DrawAxis(3, bp.Axis(bp.Meta.HiVert), bp.Meta, g)
                             End If
                             Call LineStyles.DrawExtraLines(1, bp.Meta, bp.NumExtraLines, bp.ExtraLines, bp.ExtraLineAddEnds, bp.Axis(bp.Meta.LoVert), bp.Axis(bp.Meta.HiHort), g)
                         Case 4
-                            If bp.Axis(bp.Meta.HiHort).Line.Active = 1 Then Call LineStyles.DrawFrame(4, bp.Axis(bp.Meta.HiHort), bp.Meta, g)
-                            If bp.Axis(bp.Meta.LoHort).Line.Active = 1 Then Call LineStyles.DrawFrame(4, bp.Axis(bp.Meta.LoHort), bp.Meta, g)
+                            If bp.Axis(bp.Meta.HiHort).Line.Active = 1 Then Call PlotShapeDrawer.DrawAxis(4, bp.Axis(bp.Meta.HiHort), bp.Meta, g)
+                            If bp.Axis(bp.Meta.LoHort).Line.Active = 1 Then Call PlotShapeDrawer.DrawAxis(4, bp.Axis(bp.Meta.LoHort), bp.Meta, g)
                         Case 5
                             ' Horizontal tick labels are reversed only in orientation 0, and only
                             ' when ReverseGroupAxisOrder is set.
@@ -683,14 +683,14 @@ Partial Module BoxPlotRendering
                             ShowHortTicks = False
                             If bp.Axis(bp.Meta.HiHort).TickMajor.Active <> 0 Then ShowHortTicks = True
                             If bp.Axis(bp.Meta.HiHort).TickMinor.Active <> 0 Then ShowHortTicks = True
-                            If ShowHortTicks Then Call LineStyles.DrawFrame(6, bp.Axis(bp.Meta.HiHort), bp.Meta, g)
+                            If ShowHortTicks Then Call PlotShapeDrawer.DrawAxis(6, bp.Axis(bp.Meta.HiHort), bp.Meta, g)
                             ShowHortTicks = False
                             If bp.Axis(bp.Meta.LoHort).TickMajor.Active <> 0 Then ShowHortTicks = True
                             If bp.Axis(bp.Meta.LoHort).TickMinor.Active <> 0 Then ShowHortTicks = True
-                            If ShowHortTicks Then Call LineStyles.DrawFrame(6, bp.Axis(bp.Meta.LoHort), bp.Meta, g)
+                            If ShowHortTicks Then Call PlotShapeDrawer.DrawAxis(6, bp.Axis(bp.Meta.LoHort), bp.Meta, g)
                         Case 7
-                            If bp.Axis(bp.Meta.LoVert).Line.Active = 1 Then Call LineStyles.DrawFrame(7, bp.Axis(bp.Meta.LoVert), bp.Meta, g)
-                            If bp.Axis(bp.Meta.HiVert).Line.Active = 1 Then Call LineStyles.DrawFrame(7, bp.Axis(bp.Meta.HiVert), bp.Meta, g)
+                            If bp.Axis(bp.Meta.LoVert).Line.Active = 1 Then Call PlotShapeDrawer.DrawAxis(7, bp.Axis(bp.Meta.LoVert), bp.Meta, g)
+                            If bp.Axis(bp.Meta.HiVert).Line.Active = 1 Then Call PlotShapeDrawer.DrawAxis(7, bp.Axis(bp.Meta.HiVert), bp.Meta, g)
                         Case 8
                             ' Vertical tick labels are reversed only in orientation 1, and only
                             ' when ReverseGroupAxisOrder is not set.
@@ -705,11 +705,11 @@ Partial Module BoxPlotRendering
                             ShowVertTicks = False
                             If bp.Axis(bp.Meta.LoVert).TickMajor.Active <> 0 Then ShowVertTicks = True
                             If bp.Axis(bp.Meta.LoVert).TickMinor.Active <> 0 Then ShowVertTicks = True
-                            If ShowVertTicks Then Call LineStyles.DrawFrame(9, bp.Axis(bp.Meta.LoVert), bp.Meta, g)
+                            If ShowVertTicks Then Call PlotShapeDrawer.DrawAxis(9, bp.Axis(bp.Meta.LoVert), bp.Meta, g)
                             ShowVertTicks = False
                             If bp.Axis(bp.Meta.HiVert).TickMajor.Active <> 0 Then ShowVertTicks = True
                             If bp.Axis(bp.Meta.HiVert).TickMinor.Active <> 0 Then ShowVertTicks = True
-                            If ShowVertTicks Then Call LineStyles.DrawFrame(9, bp.Axis(bp.Meta.HiVert), bp.Meta, g)
+                            If ShowVertTicks Then Call PlotShapeDrawer.DrawAxis(9, bp.Axis(bp.Meta.HiVert), bp.Meta, g)
                         Case 10
                             Call DrawBoxElements(10, bp, YVals, YOrder, GroupStart, BoxLabels, DensityTrace, DensityPoints, Summaries, g)
                         Case 11
@@ -741,12 +741,12 @@ Partial Module BoxPlotRendering
                             'ADD DOT PLOT
                             If bp.Box.ShowDotPlot <> 0 Then Call DrawBoxElements(13, bp, YVals, YOrder, GroupStart, BoxLabels, DensityTrace, DensityPoints, Summaries, g)
                         Case 18
-                            If bp.NumLines > 0 Then Call LineStyles.DrawMissingLines(bp.Meta.Rotated, bp.NumLines, bp.Line, bp.Meta, bp.Axis(bp.Meta.LoVert), bp.Axis(bp.Meta.HiHort), g)
+                            If bp.NumLines > 0 Then Call PlotShapeDrawer.DrawActiveLines(bp.Meta.Rotated, bp.NumLines, bp.Line, bp.Meta, bp.Axis(bp.Meta.LoVert), bp.Axis(bp.Meta.HiHort), g)
                         Case 19
                             If bp.ExtraSymbols.NumRefs > 0 Then Call DrawExtraSymbols(bp, g)
                         Case 20
                             For z = 1 To bp.Labs.NumComments
-                                Call LineStyles.DrawP3Labels(bp.Meta.Rotated, bp.Labs.Comments(z), bp.Axis(bp.Meta.LoVert), bp.Axis(bp.Meta.LoHort), bp.Meta, g)
+                                Call PlotShapeDrawer.DrawComment(bp.Meta.Rotated, bp.Labs.Comments(z), bp.Axis(bp.Meta.LoVert), bp.Axis(bp.Meta.LoHort), bp.Meta, g)
                             Next z
                         Case 21
                             If bp.Legend.ShowLegend <> 0 Then Call DrawLegend(bp, g)
@@ -761,23 +761,23 @@ Partial Module BoxPlotRendering
 
         ' Runs after the metafile and graphics are disposed. Cancellation or a missing metafile
         ' returns before this point.
-        Call PlotWriter2.FinalizeLayout(bp.Axis(bp.Meta.HiGrp).Label)
-        Call PlotWriter2.FinalizeLayout(bp.Axis(bp.Meta.LoGrp).Label)
-        Call PlotWriter2.FinalizeLayout(bp.Axis(bp.Meta.LoNum).Label)
-        Call PlotWriter2.FinalizeLayout(bp.Axis(bp.Meta.HiNum).Label)
-        Call PlotWriter2.FinalizeLayout(bp.Labs.Title1(aHort1))
-        Call PlotWriter2.FinalizeLayout(bp.Labs.Title2(aHort1))
-        Call PlotWriter2.FinalizeLayout(bp.Labs.Title1(aHortHi))
-        Call PlotWriter2.FinalizeLayout(bp.Labs.Title2(aHortHi))
-        Call PlotWriter2.FinalizeLayout(bp.Labs.Title1(aVert1))
-        Call PlotWriter2.FinalizeLayout(bp.Labs.Title2(aVert1))
-        Call PlotWriter2.FinalizeLayout(bp.Labs.Title1(aVert2))
-        Call PlotWriter2.FinalizeLayout(bp.Labs.Title2(aVert2))
+        Call PlotWriter2.RestoreLabel(bp.Axis(bp.Meta.HiGrp).Label)
+        Call PlotWriter2.RestoreLabel(bp.Axis(bp.Meta.LoGrp).Label)
+        Call PlotWriter2.RestoreLabel(bp.Axis(bp.Meta.LoNum).Label)
+        Call PlotWriter2.RestoreLabel(bp.Axis(bp.Meta.HiNum).Label)
+        Call PlotWriter2.RestoreLabel(bp.Labs.Title1(aHort1))
+        Call PlotWriter2.RestoreLabel(bp.Labs.Title2(aHort1))
+        Call PlotWriter2.RestoreLabel(bp.Labs.Title1(aHortHi))
+        Call PlotWriter2.RestoreLabel(bp.Labs.Title2(aHortHi))
+        Call PlotWriter2.RestoreLabel(bp.Labs.Title1(aVert1))
+        Call PlotWriter2.RestoreLabel(bp.Labs.Title2(aVert1))
+        Call PlotWriter2.RestoreLabel(bp.Labs.Title1(aVert2))
+        Call PlotWriter2.RestoreLabel(bp.Labs.Title2(aVert2))
         For z = 1 To bp.Labs.NumComments
-            Call PlotWriter2.FinalizeLayout(bp.Labs.Comments(z))
+            Call PlotWriter2.RestoreLabel(bp.Labs.Comments(z))
         Next z
-        Call PlotWriter2.FinalizeLayout(bp.Legend.Label)
-        Call PlotWriter2.FinalizeLayout(bp.Legend.Label2)
+        Call PlotWriter2.RestoreLabel(bp.Legend.Label)
+        Call PlotWriter2.RestoreLabel(bp.Legend.Label2)
 
 #End Region
     End Sub

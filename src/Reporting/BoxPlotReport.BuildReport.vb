@@ -31,8 +31,8 @@ Partial Friend NotInheritable Class BoxPlotReport
         Cursor.Current = Cursors.WaitCursor
         ReportSettings.RulerCounter = 0
         Dim VPerm As Single = 0
-        RandomSource.SSRWS(VPerm)
-        ValueTools.WriteRichTextBox(RespColGrpCol, _columnHeaders)
+        RandomSource.Seed(VPerm)
+        ValueTools.LoadLabels(RespColGrpCol, _columnHeaders)
 
         _firstLabel = ValueFormatter.FormatValue(_cells(151).ParagraphValues(0), _mode)
         _dataSourcePath = ValueFormatter.FormatValue(_cells(153).ParagraphValues(0), _mode)

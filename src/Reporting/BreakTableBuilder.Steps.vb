@@ -131,7 +131,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
         Left = block.Column + 1
         Right = block.Column + block.ColumnCount
         Factors(1).Var.VarNo = Left
-        Factors(1).VarName = CellWriter.ComputeLimit(0, 0, 0, Left)
+        Factors(1).VarName = CellWriter.GetVariableName(0, 0, 0, Left)
         Factors(2).VarName = ""
         BreakParams(1).NumBreaks = 0
         ReDim SourceGrid(2, block.RowCount * (block.ColumnCount - 1))
@@ -150,7 +150,7 @@ Partial Friend NotInheritable Class BreakTableBuilder
                 BreakParams(1).NumBreaks += 1
                 SourceGrid(1, BreakParams(1).NumBreaks) = CStr(label)
                 CellGrid(1, BreakParams(1).NumBreaks) = Row
-                SourceGrid(2, BreakParams(1).NumBreaks) = CellWriter.ComputeLimit(0, 0, 0, Column)
+                SourceGrid(2, BreakParams(1).NumBreaks) = CellWriter.GetVariableName(0, 0, 0, Column)
                 CellGrid(2, BreakParams(1).NumBreaks) = Column
                 Weights(BreakParams(1).NumBreaks) = CDbl(count)
             Next Column
@@ -242,30 +242,6 @@ Partial Friend NotInheritable Class BreakTableBuilder
         FillCellStatistic(7)
     End Sub
     Private Sub FillStatistic8()
-        FillCellStatistic(8)
-    End Sub
-    Private Sub ComputeStatistic1()
-        FillCellStatistic(1)
-    End Sub
-    Private Sub ComputeStatistic2(ByVal percent As Boolean)
-        FillCellStatistic(2, percent)
-    End Sub
-    Private Sub ComputeStatistic3(ByVal percent As Boolean)
-        FillCellStatistic(3, percent)
-    End Sub
-    Private Sub ComputeStatistic4(ByVal percent As Boolean)
-        FillCellStatistic(4, percent)
-    End Sub
-    Private Sub ComputeStatistic5()
-        FillCellStatistic(5)
-    End Sub
-    Private Sub ComputeStatistic6()
-        FillCellStatistic(6)
-    End Sub
-    Private Sub ComputeStatistic7()
-        FillCellStatistic(7)
-    End Sub
-    Private Sub ComputeDefaultStatistic()
         FillCellStatistic(8)
     End Sub
 

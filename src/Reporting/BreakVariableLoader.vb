@@ -43,8 +43,8 @@ Namespace Reporting
                     ' This runs after the codes are copied, so it applies to the codes just
                     ' copied.
                     CellWriter.SortMissing(FactorList(Breaks.NumBreakVars).Var)
-                    CellWriter.SetOnline(FactorList(Breaks.NumBreakVars))
-                    FactorList(Breaks.NumBreakVars).VarName = CellWriter.ComputeLimit(Breaks.VariableNames, 0, 0, .Var.VarNo)
+                    CellWriter.PrepareFactor(FactorList(Breaks.NumBreakVars))
+                    FactorList(Breaks.NumBreakVars).VarName = CellWriter.GetVariableName(Breaks.VariableNames, 0, 0, .Var.VarNo)
                     FactorList(Breaks.NumBreakVars).VarLabel = CellWriter.GetVarLabel(.Var.VarNo)
                 End With
             Next
@@ -90,8 +90,8 @@ Namespace Reporting
                     End If
 
                     CellWriter.SortMissing(FactorList(Breaks.NumBreakVars).Var)
-                    CellWriter.SetOnline(FactorList(Breaks.NumBreakVars))
-                    FactorList(Breaks.NumBreakVars).VarName = CellWriter.ComputeLimit(Breaks.VariableNames, 0, 0, .Var.VarNo)
+                    CellWriter.PrepareFactor(FactorList(Breaks.NumBreakVars))
+                    FactorList(Breaks.NumBreakVars).VarName = CellWriter.GetVariableName(Breaks.VariableNames, 0, 0, .Var.VarNo)
                     FactorList(Breaks.NumBreakVars).VarLabel = CellWriter.GetVarLabel(.Var.VarNo)
                 End With
             Next
@@ -133,8 +133,8 @@ Namespace Reporting
                         Next
                     End If
                     CellWriter.SortMissing(FactorList(Breaks.NumBreakVars).Var)
-                    CellWriter.SetOnline(FactorList(Breaks.NumBreakVars))
-                    FactorList(Breaks.NumBreakVars).VarName = CellWriter.ComputeLimit(Breaks.VariableNames, 0, 0, .Var.VarNo)
+                    CellWriter.PrepareFactor(FactorList(Breaks.NumBreakVars))
+                    FactorList(Breaks.NumBreakVars).VarName = CellWriter.GetVariableName(Breaks.VariableNames, 0, 0, .Var.VarNo)
                     FactorList(Breaks.NumBreakVars).VarLabel = CellWriter.GetVarLabel(.Var.VarNo)
                 End With
             Next
@@ -176,13 +176,13 @@ Namespace Reporting
             End If
             If ncod8 > 0 Then rd0 = MathHelper.ReadDouble(Cardpara(ncod8).ParagraphValues(0))
             If ncod5 > 0 Then
-                SpecParser.ParseIndexList(0, Cardpara(ncod5).ParagraphValues(0), ReportSettings.ActiveSkin, ncat, klass, False, "")
+                SpecParser.ParseIndexList(0, Cardpara(ncod5).ParagraphValues(0), ReportSettings.SheetColumnCount, ncat, klass, False, "")
             End If
             If ncod6 > 0 Then
-                SpecParser.ParseIndexList(0, Cardpara(ncod6).ParagraphValues(0), ReportSettings.ActiveSkin, nybin, binklass, False, "")
+                SpecParser.ParseIndexList(0, Cardpara(ncod6).ParagraphValues(0), ReportSettings.SheetColumnCount, nybin, binklass, False, "")
             End If
             If ncod7 > 0 Then
-                SpecParser.ParseIndexList(0, Cardpara(ncod7).ParagraphValues(0), ReportSettings.ActiveSkin, NYVARS, numklass, False, "")
+                SpecParser.ParseIndexList(0, Cardpara(ncod7).ParagraphValues(0), ReportSettings.SheetColumnCount, NYVARS, numklass, False, "")
             End If
             Breaks.NumYVars = ncat + nybin + NYVARS
             ' With nothing selected, FactorList and nymiss are left as the caller passed them.
@@ -202,8 +202,8 @@ Namespace Reporting
                     .DecimalPlaces = rd0
                     .Var.InternalType = FENBEFEN.Enums._InternalType.Text
                     CellWriter.SortMissing(FactorList(rk).Var)
-                    ' Only categorical entries get SetOnline.
-                    CellWriter.SetOnline(FactorList(rk))
+                    ' Only categorical entries get PrepareFactor.
+                    CellWriter.PrepareFactor(FactorList(rk))
                 End With
             Next
 
@@ -245,7 +245,7 @@ Namespace Reporting
             For rk = 1 To Breaks.NumYVars
                 With FactorList(rk)
                     .Var.Format = CellWriter.GetVfmt(.Var.VarNo)
-                    .VarName = CellWriter.ComputeLimit(0, 0, 0, .Var.VarNo)
+                    .VarName = CellWriter.GetVariableName(0, 0, 0, .Var.VarNo)
                     .VarLabel = CellWriter.GetVarLabel(.Var.VarNo)
                     If nmissing > 0 Then
                         .Var.NumMissing = nmissing
@@ -274,7 +274,7 @@ Namespace Reporting
             toggle = True
 
             If toggle And ncod6 > 0 Then
-                SpecParser.ParseIndexList(0, Cardpara(ncod6).ParagraphValues(0), ReportSettings.ActiveSkin, ynum1, klass, False, "")
+                SpecParser.ParseIndexList(0, Cardpara(ncod6).ParagraphValues(0), ReportSettings.SheetColumnCount, ynum1, klass, False, "")
             End If
             Breaks.NumYVars = ynum1 + nybin + NYVARS
             If Breaks.NumYVars = 0 Then Exit Sub
@@ -289,7 +289,7 @@ Namespace Reporting
                     .DecimalPlaces = round0
                     .Var.InternalType = FENBEFEN.Enums._InternalType.Text
                     CellWriter.SortMissing(FactorList(rk).Var)
-                    CellWriter.SetOnline(FactorList(rk))
+                    CellWriter.PrepareFactor(FactorList(rk))
                 End With
             Next
 
@@ -298,7 +298,7 @@ Namespace Reporting
             For rk = 1 To Breaks.NumYVars
                 With FactorList(rk)
                     .Var.Format = CellWriter.GetVfmt(.Var.VarNo)
-                    .VarName = CellWriter.ComputeLimit(0, 0, 0, .Var.VarNo)
+                    .VarName = CellWriter.GetVariableName(0, 0, 0, .Var.VarNo)
                     .VarLabel = CellWriter.GetVarLabel(.Var.VarNo)
                     If nmissing > 0 Then
                         .Var.NumMissing = nmissing
@@ -370,16 +370,16 @@ Namespace Reporting
             End Select
 
             If toggle And ncod6 > 0 Then
-                SpecParser.ParseIndexList(0, Cardpara(ncod6).ParagraphValues(0), ReportSettings.ActiveSkin, ynum1, klass, False, "")
+                SpecParser.ParseIndexList(0, Cardpara(ncod6).ParagraphValues(0), ReportSettings.SheetColumnCount, ynum1, klass, False, "")
             End If
             ' Binned and numeric lists both fill klass2. Only one of them is ever parsed, so they
             ' cannot overwrite each other.
             If tog2 Then
                 If ncod7 > 0 Then
-                    SpecParser.ParseIndexList(0, Cardpara(ncod7).ParagraphValues(0), ReportSettings.ActiveSkin, nybin, klass2, False, "")
+                    SpecParser.ParseIndexList(0, Cardpara(ncod7).ParagraphValues(0), ReportSettings.SheetColumnCount, nybin, klass2, False, "")
                 End If
             ElseIf tog1 AndAlso ncod8 > 0 Then
-                SpecParser.ParseIndexList(0, Cardpara(ncod8).ParagraphValues(0), ReportSettings.ActiveSkin, NYVARS, klass2, False, "")
+                SpecParser.ParseIndexList(0, Cardpara(ncod8).ParagraphValues(0), ReportSettings.SheetColumnCount, NYVARS, klass2, False, "")
             End If
 
             Breaks.NumYVars = ynum1 + nybin + NYVARS
@@ -395,7 +395,7 @@ Namespace Reporting
                     .DecimalPlaces = round0
                     .Var.InternalType = FENBEFEN.Enums._InternalType.Text
                     CellWriter.SortMissing(FactorList(rk).Var)
-                    CellWriter.SetOnline(FactorList(rk))
+                    CellWriter.PrepareFactor(FactorList(rk))
                 End With
             Next
             For i = 1 To nybin
@@ -431,7 +431,7 @@ Namespace Reporting
             For rk = 1 To Breaks.NumYVars
                 With FactorList(rk)
                     .Var.Format = CellWriter.GetVfmt(.Var.VarNo)
-                    .VarName = CellWriter.ComputeLimit(0, 0, 0, .Var.VarNo)
+                    .VarName = CellWriter.GetVariableName(0, 0, 0, .Var.VarNo)
                     .VarLabel = CellWriter.GetVarLabel(.Var.VarNo)
                     If nmissing > 0 Then
                         .Var.NumMissing = nmissing

@@ -64,7 +64,7 @@ Partial Module ButtonMetrics
             Next
             ' ApplyKind runs after the line is built, so whatever it changes affects only later
             ' calls, not the string returned here.
-            ApplyKind(category, HeaderStyle, ShowTotals, span, ShowBorders)
+            ApplyKind(category, HeaderStyle, ShowTotals, span, StartsNewRow)
             Return result
         End Function 'BuildControlLine
 
@@ -87,9 +87,9 @@ Partial Module ButtonMetrics
             Return BuildControlLine(buttonType, caption, valueText, 0, groupIndex, tag, width, left, top, size, span, minimum, 0)
         End Function 'BuildPlainControl
 
-        Public Function BuildCheckedControl(ByVal buttonType As _ButtonType, ByVal caption As String, ByVal valueText As String, ByVal groupIndex As Int32, Optional ByVal lines As Int32 = 0, Optional ByVal width As Int32 = 0, Optional ByVal left As Int32 = 0, Optional ByVal top As Int32 = 0, Optional ByVal tag As String = "", Optional ByVal span As Int32 = 0, Optional ByVal minimum As Int32 = 0) As String
+        Public Function BuildVariableTextBox(ByVal buttonType As _ButtonType, ByVal caption As String, ByVal valueText As String, ByVal groupIndex As Int32, Optional ByVal lines As Int32 = 0, Optional ByVal width As Int32 = 0, Optional ByVal left As Int32 = 0, Optional ByVal top As Int32 = 0, Optional ByVal tag As String = "", Optional ByVal span As Int32 = 0, Optional ByVal minimum As Int32 = 0) As String
             Return BuildControlLine(buttonType, caption, valueText, 0, groupIndex, tag, width, left, top, ScaleWidth(lines), span, minimum, 0)
-        End Function 'BuildCheckedControl
+        End Function 'BuildVariableTextBox
 
         Public Function BuildDataBaseTextBox(ByVal caption As String, ByVal valueText As String, ByVal groupIndex As Int32, Optional ByVal width As Int32 = 0, Optional ByVal left As Int32 = 0, Optional ByVal top As Int32 = 0, Optional ByVal tag As String = "", Optional ByVal size As Int32 = 0, Optional ByVal span As Int32 = 0, Optional ByVal minimum As Int32 = 0) As String
             ' The button type is fixed, and both extra fields are 0.
@@ -157,7 +157,7 @@ Partial Module ButtonMetrics
             For partIndex = 1 To lastIndex
                 result = result & parts(partIndex) & If(partIndex < lastIndex, GetString(76846), "")
             Next
-            ApplyKind(ButtonCategory.Underline, HeaderStyle, ShowTotals, span, ShowBorders)
+            ApplyKind(ButtonCategory.Underline, HeaderStyle, ShowTotals, span, StartsNewRow)
             Return result
         End Function 'BuildCheckBox
 
@@ -207,7 +207,7 @@ Partial Module ButtonMetrics
             Next
             ' Wrapped headings skip ApplyKind, so a wrapped check box button leaves that state
             ' untouched.
-            If HeaderStyle <> ButtonCategory.Wrapped Then ApplyKind(ButtonCategory.Divider, HeaderStyle, ShowTotals, span, ShowBorders)
+            If HeaderStyle <> ButtonCategory.Wrapped Then ApplyKind(ButtonCategory.Divider, HeaderStyle, ShowTotals, span, StartsNewRow)
             Return result
         End Function 'BuildCheckBoxButton
 
@@ -253,7 +253,7 @@ Partial Module ButtonMetrics
             For partIndex = 1 To lastIndex
                 result = result & parts(partIndex) & If(partIndex < lastIndex, GetString(76846), "")
             Next
-            ApplyKind(ButtonCategory.Bordered, HeaderStyle, ShowTotals, span, ShowBorders)
+            ApplyKind(ButtonCategory.Bordered, HeaderStyle, ShowTotals, span, StartsNewRow)
             Return result
         End Function 'BuildRadioButton
 
@@ -301,7 +301,7 @@ Partial Module ButtonMetrics
             For partIndex = 1 To lastIndex
                 result = result & parts(partIndex) & If(partIndex < lastIndex, GetString(76846), "")
             Next
-            ApplyKind(ButtonCategory.Numbered, HeaderStyle, ShowTotals, span, ShowBorders)
+            ApplyKind(ButtonCategory.Numbered, HeaderStyle, ShowTotals, span, StartsNewRow)
             Return result
         End Function 'BuildLabel
 
@@ -347,7 +347,7 @@ Partial Module ButtonMetrics
             For partIndex = 1 To lastIndex
                 result = result & parts(partIndex) & If(partIndex < lastIndex, GetString(76846), "")
             Next
-            ApplyKind(ButtonCategory.Centered, HeaderStyle, ShowTotals, span, ShowBorders)
+            ApplyKind(ButtonCategory.Centered, HeaderStyle, ShowTotals, span, StartsNewRow)
             Return result
         End Function 'BuildLabelTitle
     End Structure 'ButtonWidthCalculator

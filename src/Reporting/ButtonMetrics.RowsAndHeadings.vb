@@ -15,7 +15,7 @@ Namespace Reporting
             Public Padding As Integer
             Public Spacing As Integer
             Public MaxWidth As Integer
-            Public ShowBorders As Boolean
+            Public StartsNewRow As Boolean
             Public ShowTotals As Boolean
             Public IsBold As Boolean
             Public IsItalic As Boolean
@@ -32,7 +32,7 @@ Namespace Reporting
 						ByRef currentKind As ButtonCategory, _
 						ByRef isStacked As Boolean, _
 						ByVal level As Integer, _
-						ByVal isInline As Boolean)
+						ByVal startsNewRow As Boolean)
 
 
 				'Determine new indent level
@@ -52,17 +52,17 @@ Namespace Reporting
                         NextIndent = kind
 
                     Case ButtonCategory.Centered, ButtonCategory.Numbered
-                        ' Only an inline control at level 0 becomes the current kind; otherwise
+                        ' Only a control starting a new row at level 0 becomes the current kind; otherwise
                         ' the previous kind stays.
-                        If isInline And level = 0 Then NextIndent = kind
+                        If startsNewRow And level = 0 Then NextIndent = kind
                     Case ButtonCategory.Bold, ButtonCategory.Italic, ButtonCategory.Banner, _
                         ButtonCategory.Spreadsheet, ButtonCategory.Footer, ButtonCategory.Caption
-                        If isInline And level = 0 Then
+                        If startsNewRow And level = 0 Then
                             NextIndent = kind
                         ElseIf level = 0 Then
                             Select Case currentKind
 
-                                ' Only after these kinds does a non-inline control become current,
+                                ' Only after these kinds does a control on the same row become current,
                                 ' and it is then marked as stacked under them.
                                 Case ButtonCategory.Underline, ButtonCategory.Centered, ButtonCategory.Numbered, _
                                     ButtonCategory.Bordered, ButtonCategory.Divider
@@ -71,10 +71,10 @@ Namespace Reporting
                             End Select
                         End If
 					Case ButtonCategory.Underline, ButtonCategory.Bordered, ButtonCategory.Divider
-                        If isInline And level = 0 Then
+                        If startsNewRow And level = 0 Then
                             NextIndent = kind
                         ElseIf level = 0 Then
-                            ' When not inline, only a preceding Numbered kind is replaced.
+                            ' On the same row, only a preceding Numbered kind is replaced.
                             If currentKind = ButtonCategory.Numbered Then NextIndent = kind
                         End If
 					' Clears stacking without changing the current kind.
@@ -215,7 +215,7 @@ Namespace Reporting
                 Next
                 ' Records a row as the last control, so the next sub-heading takes the Case Else
                 ' spacing. It also clears ShowTotals.
-                ApplyKind(ButtonCategory.Header, HeaderStyle, ShowTotals, 0, ShowBorders)
+                ApplyKind(ButtonCategory.Header, HeaderStyle, ShowTotals, 0, StartsNewRow)
                 Return result
             End Function
 
@@ -275,7 +275,7 @@ Namespace Reporting
                 For k = 1 To count
                     result = result & parts(k) & If(k < count, StringTable.GetString(76846), "")
                 Next
-                ApplyKind(ButtonCategory.Indented, HeaderStyle, ShowTotals, 0, ShowBorders)
+                ApplyKind(ButtonCategory.Indented, HeaderStyle, ShowTotals, 0, StartsNewRow)
                 ' Cleared so that a sub-heading following rows under this heading steps down 3,
                 ' not back 7.
                 IsBold = False
@@ -327,7 +327,7 @@ Namespace Reporting
                     result = result & parts(k) & If(k < count, StringTable.GetString(76846), "")
                 Next
                 ' Plain is set at any level, so a following sub-heading adds no step.
-                ApplyKind(ButtonCategory.Plain, HeaderStyle, ShowTotals, level, ShowBorders)
+                ApplyKind(ButtonCategory.Plain, HeaderStyle, ShowTotals, level, StartsNewRow)
                 ' Read by the next BuildSubHeadingPanel. It is set here and cleared by
                 ' BuildHeadingPanel, and it chooses the -7 step over the +3 step.
                 IsBold = True

@@ -22,7 +22,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 				Iteration = 2
 				ChartTextY = ""
 				'If the specification limits are not all missing, then show them on the graph
-				If ColumnSpecs(203).QCListsData(0) <> 0 Then
+				If ColumnSpecs(203).Values(0) <> 0 Then
 					If _chartParams.LowerSpecFlag Then
 						ChartTextY = ChartTextY & StringTable.GetString(50054) & _chartParams.LowerSpec.ToString
 					End If
@@ -54,7 +54,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 						' and the count is passed separately.
 						ReDim Preserve ChartY(ChartNDX)
 
-						PlotRenderer.CreateHistogram(ChartTextY, ColumnSpecs(20).QCListsData(0), ColumnSpecs(21).QCListsData(0), ColumnSpecs(20).YVars, Breaks(2), ColumnLabels, ChartNDX, ChartY, StringTable.GetString(39112), StringTable.GetString(199037), _panel)
+						PlotRenderer.CreateHistogram(ChartTextY, ColumnSpecs(20).Values(0), ColumnSpecs(21).Values(0), ColumnSpecs(20).YVars, Breaks(2), ColumnLabels, ChartNDX, ChartY, StringTable.GetString(39112), StringTable.GetString(199037), _panel)
 					Case Else
 						'Multiple qc lists or segments
 						For Columns = 1 To _chartParams.CalcRows.NumSegments
@@ -88,7 +88,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 							' requested with a count of zero.
 							ReDim Preserve TempY(YIndex)
 
-							PlotRenderer.CreateHistogram(ChartTextY, ColumnSpecs(20).QCListsData(0), ColumnSpecs(21).QCListsData(0), ColumnSpecs(20).YVars, Breaks(2), ColumnLabels, YIndex, TempY, StringTable.GetString(39112) & Name, StringTable.GetString(199037), _panel)
+							PlotRenderer.CreateHistogram(ChartTextY, ColumnSpecs(20).Values(0), ColumnSpecs(21).Values(0), ColumnSpecs(20).YVars, Breaks(2), ColumnLabels, YIndex, TempY, StringTable.GetString(39112) & Name, StringTable.GetString(199037), _panel)
 
 						Next
 				End Select
@@ -111,7 +111,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 				End If
 				HeightKind.FirstSectionTitle = 1
 				'60   Distribution Plot
-				Call ReportPrinter.ResolveSettings(Breaks(1), StringTable.GetString(842591) & Unit, 129, 130, 7, RowLabels, LimitCount, Headers, _rulers, Sections, HeightKind)
+				Call ReportPrinter.WritePictureSection(Breaks(1), StringTable.GetString(842591) & Unit, 129, 130, 7, RowLabels, LimitCount, Headers, _rulers, Sections, HeightKind)
 
 			End If
 		End If
@@ -170,7 +170,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 					If Breaks(2) >= Columns Then
 						QCSelections(1) = ColumnLabels(Columns)
 						HeightKind.FirstSectionTitle = 1
-						Call ReportPrinter.ResolveSettings(1, StringTable.GetString(844846) & Name, 131, 132, 7, QCSelections, LimitCount, Headers, _rulers, Sections, HeightKind)
+						Call ReportPrinter.WritePictureSection(1, StringTable.GetString(844846) & Name, 131, 132, 7, QCSelections, LimitCount, Headers, _rulers, Sections, HeightKind)
 					End If
 				End If
 			End If

@@ -78,13 +78,13 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 					NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(570922) & FirstIndex)
 				End With
 			End If
-			CellWriter.ConvertValue(XBars(FirstIndex).xbar, 1, 1, XBars(FirstIndex).Row, Lengths, CellGrid)
+			CellWriter.WriteStorageValue(XBars(FirstIndex).xbar, 1, 1, XBars(FirstIndex).Row, Lengths, CellGrid)
 			' The second column holds the range when RangeChart is 0, otherwise the standard
 			' deviation.
 			If _chartParams.RangeChart = 0 Then
-				CellWriter.ConvertValue(XBars(FirstIndex).Range, 2, 1, XBars(FirstIndex).Row, Lengths, CellGrid)
+				CellWriter.WriteStorageValue(XBars(FirstIndex).Range, 2, 1, XBars(FirstIndex).Row, Lengths, CellGrid)
 			Else
-				CellWriter.ConvertValue(XBars(FirstIndex).SD, 2, 1, XBars(FirstIndex).Row, Lengths, CellGrid)
+				CellWriter.WriteStorageValue(XBars(FirstIndex).SD, 2, 1, XBars(FirstIndex).Row, Lengths, CellGrid)
 			End If
 		Next FirstIndex
 	End Sub
@@ -156,7 +156,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 					If XBars(TableColumns).Count = _chartParams.MaxCount Then
 						Damping = _chartParams.d3mc
 					Else
-						Damping = NormalDistribution.SigmaFactor(XBars(TableColumns).Count, Forces)
+						Damping = NormalDistribution.GetD3(XBars(TableColumns).Count, Forces)
 					End If
 					Deviation = Damping * _decimals(Columns, Cells)
 				Else
@@ -164,7 +164,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 						Spacing = _chartParams.f1mc
 					Else
 						YieldStress = NormalDistribution.CorrectionFactor(XBars(TableColumns).Count)
-						Spacing = NormalDistribution.RangeSigmaFactor(XBars(TableColumns).Count, YieldStress)
+						Spacing = NormalDistribution.GetF1(XBars(TableColumns).Count, YieldStress)
 					End If
 					_chartParams.Mean(Columns) = InfluenceLine(Columns, Cells)
 					Deviation = Spacing * _decimals(Columns, Cells)

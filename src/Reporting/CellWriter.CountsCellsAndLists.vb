@@ -18,23 +18,7 @@ Partial Module CellWriter
         Return GetCount()
     End Function
 
-    Function GetModel() As Integer
-        Return GetCount()
-    End Function
-
     Function GetRecordCount() As Integer
-        Return GetCount()
-    End Function
-
-    Function GetParameterIndex() As Integer
-        Return GetCount()
-    End Function
-
-    Function GetSheetIndex() As Integer
-        Return GetCount()
-    End Function
-
-    Function CheckForMacroCnt() As Integer
         Return GetCount()
     End Function
 
@@ -45,14 +29,14 @@ Partial Module CellWriter
     ''' </summary>
     Function CheckVariable(ByVal varNo As Integer, ByVal rowLimit As Integer, ByVal title As String) As Integer
         If varNo < 1 OrElse CountObservations(varNo, rowLimit) > 0 Then Return MsgBoxResult.Yes
-        Return MsgBox(ComputeLimit(0, 0, 0, varNo), MsgBoxStyle.YesNo Or MsgBoxStyle.Question, title)
+        Return MsgBox(GetVariableName(0, 0, 0, varNo), MsgBoxStyle.YesNo Or MsgBoxStyle.Question, title)
     End Function
 
     ''' <summary>The names of the variables indices(1 To count) as nameOption asks, in a list.</summary>
     Function BuildVariableList(ByVal count As Integer, ByRef indices() As Integer, ByVal nameOption As Integer, ByVal addConstant As Integer, ByVal power As Integer) As String
         Dim names As New List(Of String)
         For i As Integer = 1 To Math.Min(count, UBound(indices))
-            names.Add(ComputeLimit(nameOption, addConstant, power, indices(i)))
+            names.Add(GetVariableName(nameOption, addConstant, power, indices(i)))
         Next
         Return String.Join(", ", names)
     End Function
@@ -70,7 +54,7 @@ Partial Module CellWriter
     '---------------------------------------------------------------- writing cases
 
     ''' <summary>Writes a result to the data sheet at row and column (1-based); -1.7E+308 empties the cell.</summary>
-    Sub AddWeighted(ByVal value As Double, ByVal row As Integer, ByVal column As Integer)
+    Sub WriteNumber(ByVal value As Double, ByVal row As Integer, ByVal column As Integer)
         PutCell(value, row, column)
     End Sub
 
@@ -87,18 +71,6 @@ Partial Module CellWriter
     End Sub
 
     Sub WriteCell(ByVal text As String, ByVal row As Integer, ByVal column As Integer)
-        PutCell(text, row, column)
-    End Sub
-
-    Sub ConvertEtc(ByVal text As String, ByVal row As Integer, ByVal column As Integer)
-        PutCell(text, row, column)
-    End Sub
-
-    Sub RsetCell(ByVal text As String, ByVal row As Integer, ByVal column As Integer)
-        PutCell(text, row, column)
-    End Sub
-
-    Sub WriteEmptyText(ByVal text As String, ByVal row As Integer, ByVal column As Integer)
         PutCell(text, row, column)
     End Sub
 
@@ -132,7 +104,7 @@ Partial Module CellWriter
         Dim found As Integer = 0
         Dim numbers() As Integer = Nothing
         RefreshNames()
-        SpecParser.ParseIndexList(0, spec, ReportSettings.ActiveSkin, found, numbers, False, "")
+        SpecParser.ParseIndexList(0, spec, ReportSettings.SheetColumnCount, found, numbers, False, "")
         counts(item) = found
         If found > UBound(columns, 2) Then ReDim Preserve columns(UBound(columns, 1), found)
         For j As Integer = 1 To found
@@ -140,51 +112,7 @@ Partial Module CellWriter
         Next
     End Sub
 
-    Sub ParseGroupList(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
-    Sub ReadLevels(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
     Sub ParseIndexList(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
-    Sub AddInteger(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
-    Sub SetBreakVar(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
-    Sub ParseOptions(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
-    Sub ParseCellList(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
-    Sub ParseCounter(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
-    Sub ReadCodeList(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
-    Sub ReadGroupRanges(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
-    Sub ReadRowGroups(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
-    Sub LoadFactorOrder(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
         ParseColumnList(item, spec, counts, columns)
     End Sub
 
@@ -192,34 +120,10 @@ Partial Module CellWriter
         ParseColumnList(item, spec, counts, columns)
     End Sub
 
-    Sub ReadTimePeriods(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
-    Sub ReadHierarchy(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
-    Sub ReadRowCodes(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
-    Sub ParseRowList(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
-    Sub ReadRowValues(ByVal item As Integer, ByVal spec As String, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ParseColumnList(item, spec, counts, columns)
-    End Sub
-
     ''' <summary>Writes value at row in the index-th storage column of result item, when one is set.</summary>
-    Sub ConvertValue(ByVal value As Double, ByVal item As Integer, ByVal index As Integer, ByVal row As Integer, ByRef counts() As Integer, ByRef columns(,) As Integer)
+    Sub WriteStorageValue(ByVal value As Double, ByVal item As Integer, ByVal index As Integer, ByVal row As Integer, ByRef counts() As Integer, ByRef columns(,) As Integer)
         If item > UBound(counts) OrElse index > counts(item) OrElse index > UBound(columns, 2) Then Exit Sub
         If columns(item, index) > 0 Then PutCell(value, row, columns(item, index))
-    End Sub
-
-    Sub ApplyUpdate(ByVal value As Double, ByVal item As Integer, ByVal index As Integer, ByVal row As Integer, ByRef counts() As Integer, ByRef columns(,) As Integer)
-        ConvertValue(value, item, index, row, counts, columns)
     End Sub
 
     '---------------------------------------------------------------- whole columns
@@ -239,14 +143,10 @@ Partial Module CellWriter
     End Sub
 
     ''' <summary>Lets a number column's cells take typed numbers as numbers (no cell type of their own).</summary>
-    Sub ApplyNumberFormat(ByVal varNo As Integer)
+    Sub ResetColumnFormat(ByVal varNo As Integer)
         If varNo < 1 Then Exit Sub
         If varNo > DataSheet.ColumnCount Then DataSheet.ColumnCount = varNo
         DataSheet.Columns(varNo - 1).CellType = Nothing
-    End Sub
-
-    Sub ResetColumnFormat(ByVal varNo As Integer)
-        ApplyNumberFormat(varNo)
     End Sub
 
     '---------------------------------------------------------------- saving cells to a file and the clipboard
@@ -311,10 +211,6 @@ Partial Module CellWriter
         ShowStatus(text, isError, refresh)
     End Sub
 
-    Sub WriteLog(ByVal text As String, ByVal isError As Boolean, ByVal refresh As Boolean)
-        ShowStatus(text, isError, refresh)
-    End Sub
-
     Sub ShowProgress(ByVal text As String, ByVal isError As Boolean, ByVal refresh As Boolean)
         ShowStatus(text, isError, refresh)
     End Sub
@@ -327,10 +223,6 @@ Partial Module CellWriter
         ShowStatus(text, isError, refresh)
     End Sub
 
-    Sub RunEditCommand(ByVal text As String, ByVal isError As Boolean, ByVal refresh As Boolean)
-        ShowStatus(text, isError, refresh)
-    End Sub
-
     ''' <summary>Holds the data grid's layout while it is filled (True) and lets it lay out again (False).</summary>
     Sub SpreadLock(ByVal locked As Boolean)
         If locked Then
@@ -340,7 +232,7 @@ Partial Module CellWriter
         End If
     End Sub
 
-    Sub DatasheetDisplayed(ByVal shown As Boolean)
+    Sub SetDatasheetVisible(ByVal shown As Boolean)
         AppContext.ActiveDocument.GridWindow.SpreadControl.Visible = shown
     End Sub
 
@@ -391,10 +283,6 @@ Partial Module CellWriter
         End Using
     End Function
 
-    Function FileListCheck(ByRef fileName As String, ByRef clean As Integer, ByVal kind As DataTypes._FileList) As DialogResult
-        Return FileListSelect(fileName, clean, kind)
-    End Function
-
     '---------------------------------------------------------------- the import preview's column tags
 
     ''' <summary>Splits a preview column's tag, "import flag, separator, data kind code".</summary>
@@ -411,10 +299,6 @@ Partial Module CellWriter
     End Function
 
     Function IsImportColumn(ByVal tag As String) As Boolean
-        Return IsIncluded(tag)
-    End Function
-
-    Function DataTypeCodeExists(ByVal tag As String) As Boolean
         Return IsIncluded(tag)
     End Function
 

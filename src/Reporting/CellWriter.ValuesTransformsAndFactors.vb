@@ -183,10 +183,6 @@ Partial Module CellWriter
         ReadSubgroup(row, size, table, flags, values, missingCount)
     End Sub
 
-    Sub FillRow(ByVal row As Integer, ByVal size As Integer, ByRef table(,) As Object, ByRef flags() As Boolean, ByRef values() As Object, ByRef missingCount As Integer)
-        ReadSubgroup(row, size, table, flags, values, missingCount)
-    End Sub
-
     Sub PutRowInArray(ByVal row As Integer, ByVal size As Integer, ByRef table(,) As Object, ByRef flags() As Boolean, ByRef values() As Object, ByRef missingCount As Integer)
         ReadSubgroup(row, size, table, flags, values, missingCount)
     End Sub
@@ -229,7 +225,7 @@ Partial Module CellWriter
     End Function
 
     ''' <summary>Takes a value on the transformed scale back to the scale of the data.</summary>
-    Function TransformValue(ByVal power As Integer, ByVal addConstant As Double, ByVal y As Double) As Double
+    Function InverseTransform(ByVal power As Integer, ByVal addConstant As Double, ByVal y As Double) As Double
         If y = MissingValue Then Return MissingValue
         Select Case power
             Case 1 : Return Math.Exp(y) - addConstant
@@ -240,16 +236,12 @@ Partial Module CellWriter
         End Select
     End Function
 
-    Function InverseTransform(ByVal power As Integer, ByVal addConstant As Double, ByVal y As Double) As Double
-        Return TransformValue(power, addConstant, y)
-    End Function
-
     Function Untransform(ByVal power As Integer, ByVal addConstant As Double, ByVal y As Double) As Double
-        Return TransformValue(power, addConstant, y)
+        Return InverseTransform(power, addConstant, y)
     End Function
 
     Function ReverseTransform(ByVal power As Integer, ByVal addConstant As Double, ByVal y As Double) As Double
-        Return TransformValue(power, addConstant, y)
+        Return InverseTransform(power, addConstant, y)
     End Function
 
     ''' <summary>The transformation written around name, such as ln(x + 5) or (x)^2.</summary>
@@ -312,7 +304,7 @@ Partial Module CellWriter
     Sub PrepareFactor(ByRef factor As Factors.FactorType)
         PrepareVariable(factor.Var)
         If factor.Var.VarNo < 1 Then Exit Sub
-        If factor.VarName = "" Then factor.VarName = ComputeLimit(0, 0, 0, factor.Var.VarNo)
+        If factor.VarName = "" Then factor.VarName = GetVariableName(0, 0, 0, factor.Var.VarNo)
         If factor.VarLabel = "" Then factor.VarLabel = GetVarLabel(factor.Var.VarNo)
     End Sub
 
@@ -320,71 +312,11 @@ Partial Module CellWriter
         PrepareFactor(factor)
     End Sub
 
-    Sub ResetFactor(ByRef factor As Factors.FactorType)
-        PrepareFactor(factor)
-    End Sub
-
-    Sub CheckFactor(ByRef factor As Factors.FactorType)
-        PrepareFactor(factor)
-    End Sub
-
-    Sub SetOnline(ByRef factor As Factors.FactorType)
-        PrepareFactor(factor)
-    End Sub
-
-    Sub ClearFactor(ByRef factor As Factors.FactorType)
-        PrepareFactor(factor)
-    End Sub
-
     Sub LoadFactorData(ByRef factor As Factors.FactorType)
         PrepareFactor(factor)
     End Sub
 
-    Sub LoadFactorStats(ByRef factor As Factors.FactorType)
-        PrepareFactor(factor)
-    End Sub
-
-    Sub LoadCategories(ByRef factor As Factors.FactorType)
-        PrepareFactor(factor)
-    End Sub
-
     Sub InitCategoryFactor(ByRef factor As Factors.FactorType)
-        PrepareFactor(factor)
-    End Sub
-
-    Sub PrepareCategories(ByRef factor As Factors.FactorType)
-        PrepareFactor(factor)
-    End Sub
-
-    Sub LoadLevels(ByRef factor As Factors.FactorType)
-        PrepareFactor(factor)
-    End Sub
-
-    Sub FillBlankLevels(ByRef factor As Factors.FactorType)
-        PrepareFactor(factor)
-    End Sub
-
-    Sub ApplyCategoricalOptions(ByRef factor As Factors.FactorType)
-        PrepareFactor(factor)
-    End Sub
-
-    Sub ClearCodes(ByRef factor As Factors.FactorType)
-        PrepareFactor(factor)
-    End Sub
-
-    Sub GetForceType(ByRef factor As Factors.FactorType)
-        PrepareFactor(factor)
-    End Sub
-
-    Sub AssignNewVariable(ByRef factor As Factors.FactorType)
-        PrepareFactor(factor)
-    End Sub
-
-    Sub AllocateLabel(ByRef factor As Factors.FactorType)
-        PrepareFactor(factor)
-    End Sub
-
-    Sub SetIndicators(ByRef factor As Factors.FactorType)
         PrepareFactor(factor)
     End Sub
 

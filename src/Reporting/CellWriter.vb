@@ -88,13 +88,13 @@ Partial Module CellWriter
     '---------------------------------------------------------------- variable names and properties
 
     ''' <summary>
-    ''' Reads the variable names from the variable sheet into ReportSettings: ActiveSkin is the
+    ''' Reads the variable names from the variable sheet into ReportSettings: SheetColumnCount is the
     ''' number of data sheet columns, Columns the names (C and the number where none is typed),
     ''' LevelNames the names upper-cased, and SortOrder the variables longest name first.
     ''' </summary>
     Sub RefreshNames()
         Dim count As Integer = DataSheet.ColumnCount
-        ReportSettings.ActiveSkin = count
+        ReportSettings.SheetColumnCount = count
         ReDim ReportSettings.Columns(count)
         ReDim ReportSettings.LevelNames(count)
         ReDim ReportSettings.SortOrder(count)
@@ -132,10 +132,6 @@ Partial Module CellWriter
         WriteVarInfo(value, code, varNo)
     End Sub
 
-    Sub SetText(ByVal value As Object, ByVal code As ImportModels.ChartColumnCodes, ByVal varNo As Integer)
-        WriteVarInfo(value, code, varNo)
-    End Sub
-
     ''' <summary>
     ''' Fills info with the properties of variable varNo. SaveTempFilter reads the filter saved
     ''' aside in place of the current one.
@@ -158,19 +154,7 @@ Partial Module CellWriter
         GetVarInfo(code, varNo, info)
     End Sub
 
-    Sub GetFormat(ByVal code As ImportModels.ChartColumnCodes, ByVal varNo As Integer, ByRef info As ImportModels.VarInfoType)
-        GetVarInfo(code, varNo, info)
-    End Sub
-
-    Sub GetDefaultFormat(ByVal code As ImportModels.ChartColumnCodes, ByVal varNo As Integer, ByRef info As ImportModels.VarInfoType)
-        GetVarInfo(code, varNo, info)
-    End Sub
-
     Sub LookupVariable(ByVal code As ImportModels.ChartColumnCodes, ByVal varNo As Integer, ByRef info As ImportModels.VarInfoType)
-        GetVarInfo(code, varNo, info)
-    End Sub
-
-    Sub LoadColumnFormat(ByVal code As ImportModels.ChartColumnCodes, ByVal varNo As Integer, ByRef info As ImportModels.VarInfoType)
         GetVarInfo(code, varNo, info)
     End Sub
 
@@ -219,7 +203,7 @@ Partial Module CellWriter
     ''' 2 the name with the label in brackets, any other value the name. With nameOption -1 it is
     ''' the power transformation (power, addConstant) written around x.
     ''' </summary>
-    Function ComputeLimit(ByVal nameOption As Integer, ByVal addConstant As Double, ByVal power As Integer, ByVal varNo As Integer) As String
+    Function GetVariableName(ByVal nameOption As Integer, ByVal addConstant As Double, ByVal power As Integer, ByVal varNo As Integer) As String
         If nameOption = -1 Then Return TransformLabel(power, addConstant, "x")
         If varNo < 1 Then Return ""
         If ReportSettings.Columns Is Nothing OrElse varNo > UBound(ReportSettings.Columns) Then RefreshNames()
@@ -287,27 +271,11 @@ Partial Module CellWriter
         Return GetDataType(varNo)
     End Function
 
-    Function GetVariableCode(ByVal varNo As Integer) As DataTypes.DataKind
-        Return GetDataType(varNo)
-    End Function
-
-    Function gVarNo(ByVal varNo As Integer) As DataTypes.DataKind
-        Return GetDataType(varNo)
-    End Function
-
     Function V_Type_Val(ByVal varNo As Integer) As DataTypes.DataKind
         Return GetDataType(varNo)
     End Function
 
     Function FindDataType(ByVal varNo As Integer) As DataTypes.DataKind
-        Return GetDataType(varNo)
-    End Function
-
-    Function CVarPtrData(ByVal varNo As Integer) As DataTypes.DataKind
-        Return GetDataType(varNo)
-    End Function
-
-    Function XvDataType(ByVal varNo As Integer) As DataTypes.DataKind
         Return GetDataType(varNo)
     End Function
 

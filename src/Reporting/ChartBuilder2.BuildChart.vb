@@ -239,11 +239,11 @@ Partial Friend NotInheritable Class ChartBuilder2
         ' Unstaged charts take a single fixed mean and sigma. Staged charts read per-stage limits
         ' from the same setting slots, 36 to 38 and 40 to 41.
         If ChartParams.StageType = 0 Then
-            ChartCalculator.SetFixedMean(36, 37, 38, ChartParams.FixedMeanInt, ChartParams.fixedxbar, Records)
-            ChartCalculator.SetFixedSigma(ChartType, 40, 41, SectionCount, ChartParams.FixedSigma, Records)
+            ChartCalculator.ReadFixedMean(36, 37, 38, ChartParams.FixedMeanInt, ChartParams.fixedxbar, Records)
+            ChartCalculator.ReadFixedSigma(ChartType, 40, 41, SectionCount, ChartParams.FixedSigma, Records)
         Else
-            ChartCalculator.SetStageLimits(1, 36, 37, 38, ChartParams.FixedMeanInt, Samples, Order, Total, Records)
-            ChartCalculator.SetStageLimits(2, ChartType, 40, 41, SectionCount, Readings, Order, Remaining, Records)
+            ChartCalculator.ReadStageValues(1, 36, 37, 38, ChartParams.FixedMeanInt, Samples, Order, Total, Records)
+            ChartCalculator.ReadStageValues(2, ChartType, 40, 41, SectionCount, Readings, Order, Remaining, Records)
         End If
         ' Marker and Code keep the first-pass FixedMeanInt and ChartType, because the second pass
         ' overwrites both.
@@ -359,8 +359,8 @@ Partial Friend NotInheritable Class ChartBuilder2
         Mark = 2
         ReDim Choices(Mark)
         ReDim Indices(Mark, 1)
-        CellWriter.ReadRowValues(1, Records(56).stvalue(0), Choices, Indices)
-        CellWriter.ReadRowValues(2, Records(57).stvalue(0), Choices, Indices)
+        CellWriter.ParseColumnList(1, Records(56).stvalue(0), Choices, Indices)
+        CellWriter.ParseColumnList(2, Records(57).stvalue(0), Choices, Indices)
         ProgressReporter.DoEvents()
         Generation = SpecParser.ReadFirstValue(0, Records(56).stvalue(0))
         Revision = SpecParser.ReadFirstValue(0, Records(57).stvalue(0))
@@ -379,7 +379,7 @@ Partial Friend NotInheritable Class ChartBuilder2
         Ranks(1) = 0
         Ranks(2) = 0
         If ChartParams.LabelVar > 0 Then
-            CellWriter.GetDefaultFormat(ImportModels.ChartColumnCodes.FormatDefinition, ChartParams.LabelVar, VarInfo)
+            CellWriter.GetVarInfo(ImportModels.ChartColumnCodes.FormatDefinition, ChartParams.LabelVar, VarInfo)
             ' The label column is appended after the response columns at NumVars + 1, and the
             ' point-label column at NumVars + 2. LabelIndex always ends on the last appended
             ' column.
@@ -394,7 +394,7 @@ Partial Friend NotInheritable Class ChartBuilder2
         If ChartParams.PointLabelVar > 0 Then
             ' VarInfo is overwritten here. When both label columns exist, the format applied later
             ' is the point-label column's.
-            CellWriter.GetDefaultFormat(ImportModels.ChartColumnCodes.FormatDefinition, ChartParams.PointLabelVar, VarInfo)
+            CellWriter.GetVarInfo(ImportModels.ChartColumnCodes.FormatDefinition, ChartParams.PointLabelVar, VarInfo)
             LabelIndex = ChartParams.NumVars + 2
             Lookup = LabelIndex
             ReDim Preserve FactorsExtra(LabelIndex)
@@ -473,7 +473,7 @@ Partial Friend NotInheritable Class ChartBuilder2
         ' the previous report.
         ReportPrinter.ResetDocument(HeKind)
 
-        WriteRunTitles()
+        SetReportRulers()
         FillReportTitles()
         ' Sequence tells the shared routines which pass is running: 1 for limits, 2 for the chart
         ' rows.

@@ -272,7 +272,7 @@ Namespace Reporting
             CursorIndex = 1
             PointIndexes = New Integer(CursorIndex) {}
             GridCounts = New Integer(CursorIndex, 1) {}
-            CellWriter.ReadRowCodes(1, SeriesSettings(72).ParagraphValues(0), PointIndexes, GridCounts)
+            CellWriter.ParseColumnList(1, SeriesSettings(72).ParagraphValues(0), PointIndexes, GridCounts)
             PenWidth = SpecParser.ReadFirstValue(0, SeriesSettings(72).ParagraphValues(0))
             FontSize = 0
             ' FontSize becomes 1 as soon as any row-code group has a positive count. Both loops
@@ -381,7 +381,7 @@ Namespace Reporting
             ' The document and chart state are reset before titles and the first pass, so nothing
             ' from a previous report is carried over.
             ReportPrinter.ResetDocument(HeaderInfo)
-            ResetChartState()
+            InitializeRulers()
 
 
             SetReportTitles()
@@ -507,10 +507,10 @@ Namespace Reporting
             If Len(FormatText) > 0 Then GoTo Error1
             GridRows = 1
 
-            ' Only the second pass converts values and computes limits before drawing; the first
+            ' Only the second pass stores the Xbar values in the sheet before drawing; the first
             ' pass draws straight from ComputeChartData.
-            ConvertXbarValues()
-            ComputeLimits()
+            StoreXbarValues()
+            DrawSecondPassChart()
             DrawCharts()
             ReportPrinter.ReserveSectionSlots(FontSize, PointCountY, SectionItems, LabelTexts)
             ' The settings report is written only when both passes finish without error.

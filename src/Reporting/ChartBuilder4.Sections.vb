@@ -2,8 +2,8 @@ Namespace Reporting
 Partial Friend NotInheritable Class ChartBuilder4
 
     ''' <summary>The chart of the second pass, drawn after its values are stored.</summary>
-    Private Sub ComputeLimits()
-        WriteNotes()
+    Private Sub DrawSecondPassChart()
+        WriteNoteAndXbarChart()
     End Sub
 
     ''' <summary>

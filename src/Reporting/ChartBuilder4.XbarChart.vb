@@ -1,7 +1,7 @@
 Namespace Reporting
 Partial Friend NotInheritable Class ChartBuilder4
 
-	Private Sub WriteNotes()
+	Private Sub WriteNoteAndXbarChart()
 
 		Call NoteWriter.AppendText(ParentPanel.RichTextBox_Notes, StringTable.GetString(809633))
 
@@ -280,7 +280,7 @@ Partial Friend NotInheritable Class ChartBuilder4
 
 	End Sub
 
-	Private Sub ConvertXbarValues()
+	Private Sub StoreXbarValues()
 
 
 		' A FontSize of zero skips the conversion and its note.
@@ -305,7 +305,7 @@ Partial Friend NotInheritable Class ChartBuilder4
 				End If
 
 
-			Call CellWriter.ConvertValue(XbarItems(SelectedIndex).xbar, _
+			Call CellWriter.WriteStorageValue(XbarItems(SelectedIndex).xbar, _
 			                   1, _
 			                   1, _
 			        XbarItems(SelectedIndex).Row, _

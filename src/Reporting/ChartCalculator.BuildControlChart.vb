@@ -261,11 +261,11 @@ Namespace Reporting
                 AxialCount = AxialCount + 1 : End If
 
             If Parameters.StageType = 0 Then 'Then Constant xbar, constant sigma
-                ChartCalculator.SetFixedCenter(36, 37, 38, Parameters.FixedMeanInt, Parameters.fixedxbar, ResultItems)
-                ChartCalculator.SetFixedSigma(AxialCount, 40, 41, MemberIndex, Parameters.FixedSigma, ResultItems)
+                ChartCalculator.ReadFixedMean(36, 37, 38, Parameters.FixedMeanInt, Parameters.fixedxbar, ResultItems)
+                ChartCalculator.ReadFixedSigma(AxialCount, 40, 41, MemberIndex, Parameters.FixedSigma, ResultItems)
             Else 'Else Constant xbar, computed sigma
-                ChartCalculator.SetComputedLimits(1, 36, 37, 38, Parameters.FixedMeanInt, Xcoordinates, LayerIndex, HeaderRows, ResultItems)
-                ChartCalculator.SetComputedLimits(2, AxialCount, 40, 41, MemberIndex, Ycoordinates, LayerIndex, FooterRows, ResultItems)
+                ChartCalculator.ReadStageValues(1, 36, 37, 38, Parameters.FixedMeanInt, Xcoordinates, LayerIndex, HeaderRows, ResultItems)
+                ChartCalculator.ReadStageValues(2, AxialCount, 40, 41, MemberIndex, Ycoordinates, LayerIndex, FooterRows, ResultItems)
             End If
 
             ' ColumnWidth and LineCount keep the first-pass center-line setting and AxialCount,
@@ -380,8 +380,8 @@ Namespace Reporting
             ReDim StatusCodes(SelectedRow)
             ReDim PlotGridIndices(SelectedRow, 1)
 
-            CellWriter.ReadRowGroups(1, ResultItems(56).Values(0), StatusCodes, PlotGridIndices)
-            CellWriter.ReadRowGroups(2, ResultItems(57).Values(0), StatusCodes, PlotGridIndices)
+            CellWriter.ParseColumnList(1, ResultItems(56).Values(0), StatusCodes, PlotGridIndices)
+            CellWriter.ParseColumnList(2, ResultItems(57).Values(0), StatusCodes, PlotGridIndices)
             ProgressReporter.DoEvents()
             MatrixOrder = SpecParser.ReadFirstValue(0, ResultItems(56).Values(0))
             ZoneCount = SpecParser.ReadFirstValue(0, ResultItems(57).Values(0))

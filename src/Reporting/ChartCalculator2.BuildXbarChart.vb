@@ -32,7 +32,7 @@ Partial Friend NotInheritable Class ChartCalculator2
         LabelCount = 1
         ChartTitle = "" 'only one line here
         'Get Columns---------------------------------------------------------------
-        ValueTools.GetColumns(columnIndex, Names) '(IN COMMON)
+        ValueTools.LoadLabels(columnIndex, Names) '(IN COMMON)
         '-------------------------------------------------------------------------
         Parameters.ChartType = 2 '0=xbar only for imr
         ' CalcRows and ChartRows are loaded from the same cells, so both start the first pass with
@@ -318,7 +318,7 @@ Partial Friend NotInheritable Class ChartCalculator2
         ' Offsets(1) gets the number of entries parsed from cell 72 and Matrix the entries.
         ' HasNotes becomes 1 as soon as any entry is positive, and is later passed to
         ' ReserveSectionSlots.
-        Call CellWriter.ParseRowList(1, Cells(72).ParagraphValues(0), Offsets, Matrix)
+        Call CellWriter.ParseColumnList(1, Cells(72).ParagraphValues(0), Offsets, Matrix)
         Me.RunCount = SpecParser.ReadFirstValue(0, Cells(72).ParagraphValues(0)) '(IN COMMON)
         HasNotes = 0
         For LevelCount = 1 To IterationCount
@@ -553,10 +553,10 @@ Partial Friend NotInheritable Class ChartCalculator2
         If Len(Caption) > 0 Then GoTo l3740
 
         HoverIndex = 1 'set program to 1 for qcxbar chart
-        ' The subgroup means are normalized and the statistics computed before CalculateChart
+        ' The subgroup means are normalized, and the notes and chart written, before CalculateChart
         ' reads them.
         NormalizeSubgroupMeans()
-        ComputeStatistics()
+        UpdateNotesAndPlot()
         CalculateChart()
 
         ReportPrinter.ReserveSectionSlots(HasNotes, LastVisible, Sections, Names)

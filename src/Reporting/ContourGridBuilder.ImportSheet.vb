@@ -72,8 +72,8 @@ Partial Friend NotInheritable Class ContourGridBuilder
         Attempts = CInt(SeriesInfos(74).Values(0))
         ' A stored 1 becomes 0, and any other value becomes 2.
         If Attempts = 1 Then Attempts = 0 Else Attempts = 2
-        TargetFileName = ValueFormatter.BuildFileName(SeriesInfos(135).Values(0), Attempts)
-        SourceFileName = ValueFormatter.BuildFileName(SeriesInfos(136).Values(0), Attempts)
+        TargetFileName = ValueFormatter.GetFormat(SeriesInfos(135).Values(0), Attempts)
+        SourceFileName = ValueFormatter.GetFormat(SeriesInfos(136).Values(0), Attempts)
         Timeout = NextLevel(CInt(MathHelper.ReadDouble(SeriesInfos(122).Values(0))))
         Retries = NextLevel(CInt(MathHelper.ReadDouble(SeriesInfos(123).Values(0))))
         RunCount = CInt(MathHelper.ReadDouble(SeriesInfos(124).Values(0)))
@@ -103,9 +103,9 @@ Partial Friend NotInheritable Class ContourGridBuilder
         ' Path is OffsetEnd + Depth + 1, and the last slot holds Pivot. With 3 variables and 2
         ' ticks, Path is 6.
         Path = 1 + OffsetEnd
-        SpecParser.ParseIndexList(0, SeriesInfos(35).Values(0), ReportSettings.ActiveSkin, Depth, TickIndices, False, "")
+        SpecParser.ParseIndexList(0, SeriesInfos(35).Values(0), ReportSettings.SheetColumnCount, Depth, TickIndices, False, "")
         ReDim LevelIndices(0)
-        SpecParser.ParseIndexList(0, SeriesInfos(130).Values(0), ReportSettings.ActiveSkin, Height, LevelIndices, False, "")
+        SpecParser.ParseIndexList(0, SeriesInfos(130).Values(0), ReportSettings.SheetColumnCount, Height, LevelIndices, False, "")
         Path = Path + Depth
         ReDim LabelIndices(Path)
         For Bank = 1 To OffsetEnd
@@ -123,7 +123,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
         ReDim ValueEntries(Path)
         For Bank = 1 To Path
             NormalizedValues(Bank) = RandomSource.NextRandom()
-            ColumnLabels(Bank) = Trim(CellWriter.ComputeLimit(Port, 0, 0, LabelIndices(Bank)))
+            ColumnLabels(Bank) = Trim(CellWriter.GetVariableName(Port, 0, 0, LabelIndices(Bank)))
             ValueEntries(Bank).VarNo = LabelIndices(Bank)
             If Width < LabelIndices(Bank) Then Width = LabelIndices(Bank)
         Next
@@ -131,7 +131,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
         ReDim SubtitleLines(Width)
         For Bank = 1 To Path
             TitleLines(LabelIndices(Bank)) = ColumnLabels(Bank)
-            SubtitleLines(LabelIndices(Bank)) = Trim(CellWriter.ComputeLimit(0, 0, 0, LabelIndices(Bank)))
+            SubtitleLines(LabelIndices(Bank)) = Trim(CellWriter.GetVariableName(0, 0, 0, LabelIndices(Bank)))
         Next
         ReDim LowerBounds2(OffsetEnd)
         ReDim MinimaValues(OffsetEnd)

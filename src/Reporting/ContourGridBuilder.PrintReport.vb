@@ -50,7 +50,7 @@ Partial Friend NotInheritable Class ContourGridBuilder
         ' Only a positive Shift writes this section, so zero and negative values both skip it.
         If Shift > 0 Then
             HeSeriesData.FirstSectionTitle = 1
-            ReportPrinter.ResolveSettings(Shift, _messages(86), 86, 87, 10, AxisNames, SecondaryOffset, _messages, Rulers, Sections, HeSeriesData)
+            ReportPrinter.WritePictureSection(Shift, _messages(86), 86, 87, 10, AxisNames, SecondaryOffset, _messages, Rulers, Sections, HeSeriesData)
         End If
     End Sub
     Private Sub PrintSummary()
@@ -129,8 +129,8 @@ Partial Friend NotInheritable Class ContourGridBuilder
             Case 1 : ReportPrinter.WriteCells("", 0, StringTable.GetString(2626), 0, HeSeriesData)
             Case 2 : ReportPrinter.WriteCells("", 0, StringTable.GetString(2626), 0, StringTable.GetString(2606), 0, HeSeriesData)
             Case 3 : ReportPrinter.WriteCells("", 0, StringTable.GetString(2626), 0, StringTable.GetString(2606), 0, StringTable.GetString(2586), 0, HeSeriesData)
-            Case 4 : ReportPrinter.Invoke("", 0, StringTable.GetString(2626), 0, StringTable.GetString(2606), 0, StringTable.GetString(2586), 0, StringTable.GetString(2549), 0, HeSeriesData)
-            Case 5 : ReportPrinter.Invoke("", 0, StringTable.GetString(2626), 0, StringTable.GetString(2606), 0, StringTable.GetString(2586), 0, StringTable.GetString(2549), 0, StringTable.GetString(473779), 0, HeSeriesData)
+            Case 4 : ReportPrinter.WriteRow("", 0, StringTable.GetString(2626), 0, StringTable.GetString(2606), 0, StringTable.GetString(2586), 0, StringTable.GetString(2549), 0, HeSeriesData)
+            Case 5 : ReportPrinter.WriteRow("", 0, StringTable.GetString(2626), 0, StringTable.GetString(2606), 0, StringTable.GetString(2586), 0, StringTable.GetString(2549), 0, StringTable.GetString(473779), 0, HeSeriesData)
             Case Else : ReportPrinter.WriteRow("", 0, StringTable.GetString(2626), 0, StringTable.GetString(2606), 0, StringTable.GetString(2586), 0, StringTable.GetString(2549), 0, StringTable.GetString(473779), 0, StringTable.GetString(352827), 0, HeSeriesData)
         End Select
         Num2 = 0 : Num1 = 0
@@ -159,9 +159,9 @@ Partial Friend NotInheritable Class ContourGridBuilder
                         ' Channels 44 to 49 print their one-based index as a number; every other
                         ' channel is looked up by that index in ColumnNames.
                         Case 44 To 49
-                            CellPayloads(Orientation + 1) = CStr(SeriesInfos(Channel).Channel(0) + 1)
+                            CellPayloads(Orientation + 1) = CStr(SeriesInfos(Channel).Values(0) + 1)
                         Case Else
-                            CellPayloads(Orientation + 1) = ColumnNames(CInt(SeriesInfos(Channel).Channel(0) + 1))
+                            CellPayloads(Orientation + 1) = ColumnNames(CInt(SeriesInfos(Channel).Values(0) + 1))
                     End Select
                 Else
                     CellPayloads(Orientation + 1) = ""

@@ -29,7 +29,7 @@ Namespace Reporting
             '================================
             _outputCount = 1
             _description = ""
-            ValueTools.GetHistoAndXbarChartRules(saveControl, Captions)
+            ValueTools.LoadLabels(saveControl, Captions)
 
             '===============================
             'get Analysis specific variables
@@ -277,11 +277,11 @@ Namespace Reporting
             ' Single-stage charts read one fixed mean and sigma (slots 36–38 and 40–41). Staged
             ' charts read per-stage limit lists bounded by the current sheet count.
             If Parameters.StageType = 0 Then
-                ChartCalculator.GetFixedLimit(36, 37, 38, Parameters.FixedMeanInt, Parameters.fixedxbar, _annotations)
-                ChartCalculator.GetFixedLimit2(Stage, 40, 41, _passCount, Parameters.FixedSigma, _annotations)
+                ChartCalculator.ReadFixedMean(36, 37, 38, Parameters.FixedMeanInt, Parameters.fixedxbar, _annotations)
+                ChartCalculator.ReadFixedSigma(Stage, 40, 41, _passCount, Parameters.FixedSigma, _annotations)
             Else
-                ChartCalculator.GetFixedLimit3(1, 36, 37, 38, Parameters.FixedMeanInt, _upperBounds, _lineNumber, _sampleCount, _annotations)
-                ChartCalculator.GetFixedLimit3(2, Stage, 40, 41, _passCount, _lowerBounds, _lineNumber, _outputIndex, _annotations)
+                ChartCalculator.ReadStageValues(1, 36, 37, 38, Parameters.FixedMeanInt, _upperBounds, _lineNumber, _sampleCount, _annotations)
+                ChartCalculator.ReadStageValues(2, Stage, 40, 41, _passCount, _lowerBounds, _lineNumber, _outputIndex, _annotations)
             End If
             ' These keep the first-pass mean setting and Stage, because both are overwritten
             ' before the second pass.
@@ -407,8 +407,8 @@ Namespace Reporting
             ReDim _cellIndices(_wrapWidth)
             ReDim _gridIndices(_wrapWidth, 1)
 
-            CellWriter.SetBreakVar(1, _annotations(56).ParagraphValues(0), _cellIndices, _gridIndices)
-            CellWriter.SetBreakVar(2, _annotations(57).ParagraphValues(0), _cellIndices, _gridIndices)
+            CellWriter.ParseColumnList(1, _annotations(56).ParagraphValues(0), _cellIndices, _gridIndices)
+            CellWriter.ParseColumnList(2, _annotations(57).ParagraphValues(0), _cellIndices, _gridIndices)
             ProgressReporter.DoEvents()
             _loadStepCount = SpecParser.ReadFirstValue(0, _annotations(56).ParagraphValues(0))
             _solverIterations = SpecParser.ReadFirstValue(0, _annotations(57).ParagraphValues(0))
@@ -529,7 +529,7 @@ Namespace Reporting
             ' The document is reset before rows and header are prepared, and both must be ready
             ' before BuildChart runs.
             ReportPrinter.ResetDocument(Document)
-            PrepareRows()
+            InitializeRulers()
             SetReportHeader()
 
             ' Pass 1 marker, read by BuildChart.

@@ -151,16 +151,16 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 		For ReplicateCount = 1 To _chartParams.obscount
 			' Every 1000 subgroups, the progress is reset and the count is written to the notes.
 			If ReplicateCount Mod 1000 = 0 Then
-				ProgressReporter.Reset()
+				ProgressReporter.DoEvents()
 				RichTextHelper.AppendNote(_panel.RichTextBox_Notes, ResourceStrings.GetText(570922) & ReplicateCount)
 			End If
 			' Column 1 receives the mean. Column 2 receives the range or the SD, matching the
 			' chart type.
-			DataReader.AdjustValue(XbarTypes(ReplicateCount).xbar, 1, 1, XbarTypes(ReplicateCount).Row, Groups, IndexGrid)
+			DataReader.StoreValue(XbarTypes(ReplicateCount).xbar, 1, 1, XbarTypes(ReplicateCount).Row, Groups, IndexGrid)
 			If _chartParams.RangeChart = 0 Then
-				DataReader.AdjustValue(XbarTypes(ReplicateCount).Range, 2, 1, XbarTypes(ReplicateCount).Row, Groups, IndexGrid)
+				DataReader.StoreValue(XbarTypes(ReplicateCount).Range, 2, 1, XbarTypes(ReplicateCount).Row, Groups, IndexGrid)
 			Else
-				DataReader.AdjustValue(XbarTypes(ReplicateCount).SD, 2, 1, XbarTypes(ReplicateCount).Row, Groups, IndexGrid)
+				DataReader.StoreValue(XbarTypes(ReplicateCount).SD, 2, 1, XbarTypes(ReplicateCount).Row, Groups, IndexGrid)
 			End If
 		Next ReplicateCount
 	End Sub

@@ -21,16 +21,16 @@ Namespace Reporting
 
             ReportSettings.RulerCounter = 0
             Dim rdum As Single = 0
-            RandomSource.GetComputerFormats(rdum)
+            RandomSource.Seed(rdum)
 
             InitRulers()
 
-            ValueTools.GetPatterns(Formtype, Labels)
+            ValueTools.LoadLabels(Formtype, Labels)
 
-            Me.AxisName = ValueFormatter.GetVarName(Entries(169).ParagraphValues(0), SampleSize)
-            Me.SeriesName = ValueFormatter.GetVarName(Entries(171).ParagraphValues(0), SampleSize)
-            Me.GroupName = ValueFormatter.GetVarName(Entries(172).ParagraphValues(0), SampleSize)
-            Me.LegendText = ValueFormatter.GetVarName(Entries(170).ParagraphValues(0), SampleSize)
+            Me.AxisName = ValueFormatter.GetFormat(Entries(169).ParagraphValues(0), SampleSize)
+            Me.SeriesName = ValueFormatter.GetFormat(Entries(171).ParagraphValues(0), SampleSize)
+            Me.GroupName = ValueFormatter.GetFormat(Entries(172).ParagraphValues(0), SampleSize)
+            Me.LegendText = ValueFormatter.GetFormat(Entries(170).ParagraphValues(0), SampleSize)
 
             HypothesisTests.ApplyInputsPercent(1, Profiles(0), Entries)
 
@@ -39,7 +39,7 @@ Namespace Reporting
 
             ReDim IndexesA(0)
             ReDim IndexesB(0)
-            SpecParser.ParseIndexList(0, Entries(85).ParagraphValues(0), ReportSettings.ActiveSkin, Tally, IndexesA, False, "")
+            SpecParser.ParseIndexList(0, Entries(85).ParagraphValues(0), ReportSettings.SheetColumnCount, Tally, IndexesA, False, "")
 
             Direction = CInt(Entries(91).ParagraphValues(0))
 
@@ -169,7 +169,7 @@ RecErrMess:
             ValueRecordA.VarNo = IndexesA(Offset)
             ValueRecordA.InternalType = FENBEFEN.Enums._InternalType.Numeric
 
-            Me.FooterText = CellWriter.ComputeLimit(Direction, 0.0#, 0, IndexesA(Offset))
+            Me.FooterText = CellWriter.GetVariableName(Direction, 0.0#, 0, IndexesA(Offset))
 
             Tag = ""
             ' The array is sized to the row count because each row adds at most one value. Index 0

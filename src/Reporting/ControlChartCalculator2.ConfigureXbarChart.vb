@@ -243,11 +243,11 @@ Partial Friend NotInheritable Class ControlChartCalculator2
         ' Without stages, a single fixed mean and sigma are read. With stages, the per-stage
         ' values go into _bayWidths and _storyHeights.
         If _chartParams.StageType = 0 Then
-            ChartCalculator.SetFixedMean(36, 37, 38, _chartParams.FixedMeanInt, _chartParams.fixedxbar, _chartFields)
-            Call ChartCalculator.SetFixedSigma(_displayMode, 40, 41, _loadCaseCount, _chartParams.FixedSigma, _chartFields)
+            ChartCalculator.ReadFixedMean(36, 37, 38, _chartParams.FixedMeanInt, _chartParams.fixedxbar, _chartFields)
+            Call ChartCalculator.ReadFixedSigma(_displayMode, 40, 41, _loadCaseCount, _chartParams.FixedSigma, _chartFields)
         Else
-            Call ChartCalculator.SetStageValues(1, 36, 37, 38, _chartParams.FixedMeanInt, _bayWidths, _checkCount, _storyCount, _chartFields)
-            Call ChartCalculator.SetStageValues(2, _displayMode, 40, 41, _loadCaseCount, _storyHeights, _checkCount, _jointCount, _chartFields)
+            Call ChartCalculator.ReadStageValues(1, 36, 37, 38, _chartParams.FixedMeanInt, _bayWidths, _checkCount, _storyCount, _chartFields)
+            Call ChartCalculator.ReadStageValues(2, _displayMode, 40, 41, _loadCaseCount, _storyHeights, _checkCount, _jointCount, _chartFields)
         End If
         _memberCount = _chartParams.FixedMeanInt
         _groupCount = _displayMode
@@ -372,8 +372,8 @@ Partial Friend NotInheritable Class ControlChartCalculator2
         ' tables.
         ReDim _groupIndices(_sortKey)
         ReDim _scatterIndexTable(_sortKey, 1)
-        CellWriter.ReadTimePeriods(1, _chartFields(56).Values(0), _groupIndices, _scatterIndexTable)
-        CellWriter.ReadTimePeriods(2, _chartFields(57).Values(0), _groupIndices, _scatterIndexTable)
+        CellWriter.ParseColumnList(1, _chartFields(56).Values(0), _groupIndices, _scatterIndexTable)
+        CellWriter.ParseColumnList(2, _chartFields(57).Values(0), _groupIndices, _scatterIndexTable)
         ProgressReporter.DoEvents()
 
         'Set up the time period start and end
@@ -497,7 +497,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
         ' The document must be reset before the header and title block are written into it.
         ReportPrinter.ResetDocument(_heightData)
 
-        BuildReportHeader()
+        SetReportRulers()
         FillTitleBlock()
         _bayCount = 1
         CalculateChartData()

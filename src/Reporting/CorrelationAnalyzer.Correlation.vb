@@ -20,8 +20,8 @@ Namespace Reporting
 			XVariable.InternalType = FENBEFEN.Enums._InternalType.Numeric
 			DiffVariable.InternalType = FENBEFEN.Enums._InternalType.Numeric
 
-			XStatisticsText = CellWriter.ComputeLimit(RunningCount, 0, 0, XColumns(ItemIndex))
-			YStatisticsText = CellWriter.ComputeLimit(RunningCount, 0, 0, YColumns(ItemIndex))
+			XStatisticsText = CellWriter.GetVariableName(RunningCount, 0, 0, XColumns(ItemIndex))
+			YStatisticsText = CellWriter.GetVariableName(RunningCount, 0, 0, YColumns(ItemIndex))
 
 			' Arrays are filled from index 1 up to the pair count, so index 0 stays unused and
 			' LastRow is the most any run can fill.
@@ -149,7 +149,7 @@ Namespace Reporting
 
 			If [Step] <> 0 Then
 				' This output is written even when no pairs exist, before the early exit below.
-				Outputs.WriteTwoSampleTest(TwoSampleTest, PooledStats.N, ResultsStore.Upper, Deviations, _panelForm)
+				Outputs.ComputeT2(TwoSampleTest, PooledStats.N, ResultsStore.Upper, Deviations, _panelForm)
 			End If
 
 			If GroupOne.N <= 0 Then

@@ -178,13 +178,13 @@ Namespace Reporting
             ' handler and the empty-list warning.
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
             ReportSettings.RulerCounter = 0
-            RandomSource.SetProgressbar(0.0!)
+            RandomSource.Seed(0.0!)
             InitializeRulers()
-            ValueTools.ReadOptions(Lines, ColumnHeaders) 'Read in Options Grid
-            Me.FooterText = ValueFormatter.GetColumnName(ReportSections(169).VarValue(0), RowCount)
-            Me.XAxisTitle = ValueFormatter.GetColumnName(ReportSections(171).VarValue(0), RowCount)
-            Me.ChartTitle = ValueFormatter.GetColumnName(ReportSections(172).VarValue(0), RowCount)
-            Me.YAxisTitle = ValueFormatter.GetColumnName(ReportSections(170).VarValue(0), RowCount)
+            ValueTools.LoadLabels(Lines, ColumnHeaders) 'Read in Options Grid
+            Me.FooterText = ValueFormatter.GetFormat(ReportSections(169).VarValue(0), RowCount)
+            Me.XAxisTitle = ValueFormatter.GetFormat(ReportSections(171).VarValue(0), RowCount)
+            Me.ChartTitle = ValueFormatter.GetFormat(ReportSections(172).VarValue(0), RowCount)
+            Me.YAxisTitle = ValueFormatter.GetFormat(ReportSections(170).VarValue(0), RowCount)
             HypothesisTests.ApplyInputsPercent(1, Records(0), ReportSections)
             ' Abs makes a negative entry count as positive, and CInt rounds to the nearest
             ' integer. For example, -1000 gives 1000.
@@ -193,8 +193,8 @@ Namespace Reporting
             ' earlier run remains.
             ReDim XColumns(0)
             ReDim YColumns(0)
-            SpecParser.ParseIndexList(0, ReportSections(85).VarValue(0), ReportSettings.ActiveSkin, FirstRow, XColumns, False, "")
-            SpecParser.ParseIndexList(0, ReportSections(86).VarValue(0), ReportSettings.ActiveSkin, RowLimit, YColumns, False, "")
+            SpecParser.ParseIndexList(0, ReportSections(85).VarValue(0), ReportSettings.SheetColumnCount, FirstRow, XColumns, False, "")
+            SpecParser.ParseIndexList(0, ReportSections(86).VarValue(0), ReportSettings.SheetColumnCount, RowLimit, YColumns, False, "")
             RunningCount = ReportSections(91).VarValue(0)
             MaxValue = MathHelper.ReadDouble(ReportSections(151).VarValue(0))
             Offset = MathHelper.ReadDouble(ReportSections(165).VarValue(0))

@@ -151,9 +151,9 @@ Friend NotInheritable Class CorrelationReport2
         ReDim controlList(1)
 
         ' Fills numVars and varList with the analysed variables, 1-based.
-        SpecParser.ParseIndexList(1, controls(1).ParagraphValues(0), ReportSettings.ActiveSkin, numVars, varList, False, "")
+        SpecParser.ParseIndexList(1, controls(1).ParagraphValues(0), ReportSettings.SheetColumnCount, numVars, varList, False, "")
 
-        SpecParser.ParseIndexList(0, controls(2).ParagraphValues(0), ReportSettings.ActiveSkin, numControlVars, controlList, False, "")
+        SpecParser.ParseIndexList(0, controls(2).ParagraphValues(0), ReportSettings.SheetColumnCount, numControlVars, controlList, False, "")
 
         labelOption = CInt(controls(7).ParagraphValues(0))
 
@@ -178,7 +178,7 @@ Friend NotInheritable Class CorrelationReport2
         maxVarNo = 0
 
         For itemIndex = 1 To totalVars
-            labels(itemIndex) = Trim(CellWriter.ComputeLimit(labelOption, 0.0#, 0, varList(itemIndex)))
+            labels(itemIndex) = Trim(CellWriter.GetVariableName(labelOption, 0.0#, 0, varList(itemIndex)))
             varTypes(itemIndex).VarNo = varList(itemIndex)
             If maxVarNo < varList(itemIndex) Then
                 maxVarNo = varList(itemIndex)
@@ -193,14 +193,14 @@ Friend NotInheritable Class CorrelationReport2
         Next itemIndex
 
         ' Slot 1 holds the Pearson group ranges and slot 2 the Spearman ranges, matching the
-        ' second argument of the ConvertValue calls.
+        ' second argument of the WriteStorageValue calls.
         groupCount = 2
 
         ReDim groupCounts(groupCount)
         ReDim groupRanges(groupCount, 1)
 
-        CellWriter.ReadGroupRanges(1, controls(9).ParagraphValues(0), groupCounts, groupRanges)
-        CellWriter.ReadGroupRanges(2, controls(10).ParagraphValues(0), groupCounts, groupRanges)
+        CellWriter.ParseColumnList(1, controls(9).ParagraphValues(0), groupCounts, groupRanges)
+        CellWriter.ParseColumnList(2, controls(10).ParagraphValues(0), groupCounts, groupRanges)
         rowCount = CellWriter.GetCount()
         firstRow = 1
         lastRow = rowCount
@@ -396,7 +396,7 @@ L1:     Cursor.Current = Cursors.Default
                 End If
                 For varA = 1 To groupCounts(2)
                     MatrixPrinter.MapToBlockIndex(varB, varA, cellRow, cellCol)
-                    CellWriter.ConvertValue(spearmanCorr(cellRow, cellCol), 2, varA, varB, groupCounts, groupRanges)
+                    CellWriter.WriteStorageValue(spearmanCorr(cellRow, cellCol), 2, varA, varB, groupCounts, groupRanges)
                 Next varA
             Next varB
         End If
@@ -653,7 +653,7 @@ L1:     Cursor.Current = Cursors.Default
                 End If
                 For varA = 1 To groupCounts(1)
                     MatrixPrinter.MapToBlockIndex(varB, varA, cellRow, cellCol)
-                    CellWriter.ConvertValue(pearsonCorr(cellRow, cellCol), 1, varA, varB, groupCounts, groupRanges)
+                    CellWriter.WriteStorageValue(pearsonCorr(cellRow, cellCol), 1, varA, varB, groupCounts, groupRanges)
                 Next varA
             Next varB
         End If
@@ -808,7 +808,7 @@ L1:     Cursor.Current = Cursors.Default
                         ' The upper tail is doubled to give a two-sided level. A |r| at or near 1
                         ' is reported as 0 rather than dividing by zero.
                         tValue = Math.Abs(corrValue * Math.Sqrt(degreesFreedom / (1.0# - corrValue * corrValue)))
-                        probability = (1.0# - NormalDistribution.Scale(tValue, degreesFreedom)) * 2.0#
+                        probability = (1.0# - NormalDistribution.TCdf(tValue, degreesFreedom)) * 2.0#
                     Else
                         probability = 0.0#
                     End If

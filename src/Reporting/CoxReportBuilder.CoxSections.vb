@@ -24,8 +24,8 @@ Namespace Reporting
 					ReportPrinter.WriteSectionTitle(StringTable.GetString(865220), 0, _document)
 					ReportPrinter.ApplyTabStops(_rulers(8), _document)
 
-					ReportPrinter.Invoke(StringTable.GetString(840588), 0, StringTable.GetString(840588), 0, StringTable.GetString(843027), 0, StringTable.GetString(647241), 0, StringTable.GetString(647241), 0, _document)
-					ReportPrinter.Invoke(StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, StringTable.GetString(843034), 0, StringTable.GetString(340963), 0, StringTable.GetString(247822), 0, _document)
+					ReportPrinter.WriteRow(StringTable.GetString(840588), 0, StringTable.GetString(840588), 0, StringTable.GetString(843027), 0, StringTable.GetString(647241), 0, StringTable.GetString(647241), 0, _document)
+					ReportPrinter.WriteRow(StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, StringTable.GetString(843034), 0, StringTable.GetString(340963), 0, StringTable.GetString(247822), 0, _document)
 
 					ReportPrinter.ApplyFormatting(_document, 0, 0)
 				End If
@@ -41,16 +41,16 @@ Namespace Reporting
 					_adjustedValue = 0
 					_cellValues(2) = _currentIndex
 				Else
-					_cellValues(2) = _poissonSummaries(_currentIndex).NumXs
-					_cellValues(3) = ValueFormatter.FormatValue(_poissonSummaries(_currentIndex).LogLike, _labels(6))
+					_cellValues(2) = _stepwiseSummaries(_currentIndex).NumXs
+					_cellValues(3) = ValueFormatter.FormatValue(_stepwiseSummaries(_currentIndex).LogLike, _labels(6))
 					' A model whose log likelihood does not exceed the null model's reports 0, so
 					' the value is never negative.
-					If _analysis.LogLike0 < _poissonSummaries(_currentIndex).LogLike Then
+					If _analysis.LogLike0 < _stepwiseSummaries(_currentIndex).LogLike Then
 						' Pseudo R-squared is 1 - exp((2 / (NumDeaths + NumCensored)) *
 						' (LogLike0 - LogLike)). For example, with 100 deaths and censored rows, a
 						' null log likelihood of -60 and a model log likelihood of -50, it is 1 -
 						' exp(-0.2), about 0.181.
-						_adjustedValue = 1 - Exp((2 / (_analysis.NumDeaths + _analysis.NumCensored)) * (_analysis.LogLike0 - _poissonSummaries(_currentIndex).LogLike))
+						_adjustedValue = 1 - Exp((2 / (_analysis.NumDeaths + _analysis.NumCensored)) * (_analysis.LogLike0 - _stepwiseSummaries(_currentIndex).LogLike))
 					Else
 						_adjustedValue = 0
 					End If
@@ -61,7 +61,7 @@ Namespace Reporting
 				_cellValues(5) = ValueFormatter.FormatValue(_adjustedValue - _previousValue, _labels(13))
 				_previousValue = _adjustedValue
 
-				ReportPrinter.Invoke(_cellValues(1), 0, _cellValues(2), _columnGap, _cellValues(3), _columnGap, _cellValues(4), _columnGap, _cellValues(5), _columnGap, _document)
+				ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), _numberFormat, _cellValues(3), _numberFormat, _cellValues(4), _numberFormat, _cellValues(5), _numberFormat, _document)
 
 				' Resetting _lineCount makes the next row reprint the title block and column
 				' headers.
@@ -73,18 +73,18 @@ Namespace Reporting
 		End Sub
 
 		Private Sub WriteSummary()
-			_outputFileName = ""
+			_modelEquation = ""
 			For _currentIndex = 1 To _model.NumActiveXs
 				' The first term gets no joining string in front of it.
-				If Len(_outputFileName) = 0 Then
-					_outputFileName = Trim(_model.B(_currentIndex)) & StringTable.GetString(193246) & _analysis.DataSet.df(_model.XDNum(_currentIndex)).Label
+				If Len(_modelEquation) = 0 Then
+					_modelEquation = Trim(_model.B(_currentIndex)) & StringTable.GetString(193246) & _analysis.DataSet.df(_model.XDNum(_currentIndex)).Label
 				Else
 					' The extra string goes only before non-negative coefficients, because a
 					' negative coefficient's text already starts with its own minus sign.
 					If _model.B(_currentIndex) >= 0 Then
-						_outputFileName = _outputFileName & StringTable.GetString(959485)
+						_modelEquation = _modelEquation & StringTable.GetString(959485)
 					End If
-					_outputFileName = _outputFileName & StringTable.GetString(50054) & Trim(_model.B(_currentIndex)) & StringTable.GetString(193246) & _analysis.DataSet.df(_model.XDNum(_currentIndex)).Label
+					_modelEquation = _modelEquation & StringTable.GetString(50054) & Trim(_model.B(_currentIndex)) & StringTable.GetString(193246) & _analysis.DataSet.df(_model.XDNum(_currentIndex)).Label
 				End If
 			Next
 
@@ -97,8 +97,8 @@ Namespace Reporting
 
 			ReportPrinter.WriteSectionTitle(StringTable.GetString(867446), 0, _document)
 			ReportPrinter.ApplyFormatting(_document, 0, 0)
-			_outputFileName = StringTable.GetString(959490) & _outputFileName & StringTable.GetString(561758)
-			ReportPrinter.WriteCells(_outputFileName, 0, _document)
+			_modelEquation = StringTable.GetString(959490) & _modelEquation & StringTable.GetString(561758)
+			ReportPrinter.WriteCells(_modelEquation, 0, _document)
 			ReportPrinter.WriteBlankLine(_document)
 
 			ReportPrinter.WriteCells(StringTable.GetString(959501), 0, _document)
@@ -106,7 +106,7 @@ Namespace Reporting
 			ReportPrinter.WriteCells(StringTable.GetString(959754), 0, _document)
 			ReportPrinter.WriteCells(StringTable.GetString(959952), 0, _document)
 			ReportPrinter.WriteBlankLine(_document)
-			_outputFileName = ""
+			_modelEquation = ""
 		End Sub
 
 	End Class

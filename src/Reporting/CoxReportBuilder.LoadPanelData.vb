@@ -117,40 +117,40 @@ Namespace Reporting
                     _analysis.ReportStart = 0
             End Select
 
-            ' Only a cell value of exactly 1 gives a gap of 0; every other value gives 2. The gap
+            ' Only a cell value of exactly 1 gives a format of 0; every other value gives 2. The format
             ' also picks the placeholder text for unset labels below.
-            _columnGap = _chartSeries(15).pDataValue(0)
-            If _columnGap = 1 Then
-                _columnGap = 0
+            _numberFormat = _chartSeries(15).pDataValue(0)
+            If _numberFormat = 1 Then
+                _numberFormat = 0
             Else
-                _columnGap = 2
+                _numberFormat = 2
             End If
 
-            _minimumCount = 13
-            ReDim _labels(_minimumCount)
+            _labelCount = 13
+            ReDim _labels(_labelCount)
 
             ' Each 3-character slice of the string is read with Val as a cell index for label 1 to
             ' 13. A slice that reads as 0 or less leaves that label unset. A cell value n > 0
             ' names column n - 1, so the cell stores a 1-based column.
-            For _currentIndex = 1 To _minimumCount
+            For _currentIndex = 1 To _labelCount
                 _catIndex = Val(Mid(StringTable.GetString(958384), 1 + (_currentIndex - 1) * 3, 3))
                 If _catIndex > 0 Then
-                    _covariateCount = _chartSeries(_catIndex).pDataValue(0)
-                    Select Case _covariateCount
+                    _decimalsChoice = _chartSeries(_catIndex).pDataValue(0)
+                    Select Case _decimalsChoice
                         Case 0
-                            If _columnGap = 2 Then
+                            If _numberFormat = 2 Then
                                 _labels(_currentIndex) = StringTable.GetString(180486)
                             Else
                                 _labels(_currentIndex) = StringTable.GetString(949498)
                             End If
                         Case Else
-                            _labels(_currentIndex) = IndexHelper.GetColumnLabel(_covariateCount - 1, 20, True)
+                            _labels(_currentIndex) = IndexHelper.GetDecimalFormat(_decimalsChoice - 1, 20, True)
                     End Select
                 End If
             Next
 
-            MathHelper.ParseAlpha(_chartSeries(205).pDataValue(0), _analysis.Alpha, _decimalPlaces)
-            MathHelper.ParseAlpha(_chartSeries(209).pDataValue(0), _analysis.Alpha1, _decimalPlaces)
+            MathHelper.ParseAlpha(_chartSeries(205).pDataValue(0), _analysis.Alpha, _parseStatus)
+            MathHelper.ParseAlpha(_chartSeries(209).pDataValue(0), _analysis.Alpha1, _parseStatus)
 
             ' This is the two-sided critical value. For Alpha = 0.05 the quantile of 0.025 is
             ' about -1.96, so ZAlpha is 1.96.
@@ -281,14 +281,14 @@ Namespace Reporting
             _analysis.Report.VLab(0) = StringTable.GetString(387269)
 
             ReDim _valueEntries(_analysis.LastVarUsed)
-            _stratumCount = 0
+            _maxVarNo = 0
 
             For _currentIndex = 1 To _analysis.LastVarUsed
                 _analysis.Report.VLab(_currentIndex) = ColumnWriter.FormatFactor(_analysis.Report.Vars(_currentIndex), _highlightIndex, 0)
                 _valueEntries(_currentIndex) = _analysis.Report.Vars(_currentIndex).Var.Clone
-                ' After this loop _stratumCount holds the largest VarNo among the used variables.
-                If _stratumCount < _analysis.Report.Vars(_currentIndex).Var.VarNo Then
-                    _stratumCount = _analysis.Report.Vars(_currentIndex).Var.VarNo
+                ' After this loop _maxVarNo holds the largest VarNo among the used variables.
+                If _maxVarNo < _analysis.Report.Vars(_currentIndex).Var.VarNo Then
+                    _maxVarNo = _analysis.Report.Vars(_currentIndex).Var.VarNo
                 End If
             Next
 
@@ -309,16 +309,16 @@ Namespace Reporting
                 Exit Sub
             End If
 
-            _riskSetSize = CellWriter.GetCount()
-            _decimalDigits = 0
-            ' _decimalDigits ends as the highest observation count over all used variables. If
+            _sheetRowCount = CellWriter.GetCount()
+            _dataRowCount = 0
+            ' _dataRowCount ends as the highest observation count over all used variables. If
             ' that is below 2, the run stops with a message.
             For _currentIndex = 1 To _analysis.LastVarUsed
-                _rowCount = CellWriter.CountObservations(_analysis.Report.Vars(_currentIndex).Var.VarNo, _riskSetSize)
-                If _rowCount > _decimalDigits Then _decimalDigits = _rowCount
+                _rowCount = CellWriter.CountObservations(_analysis.Report.Vars(_currentIndex).Var.VarNo, _sheetRowCount)
+                If _rowCount > _dataRowCount Then _dataRowCount = _rowCount
             Next
 
-            If _decimalDigits < 2 Then
+            If _dataRowCount < 2 Then
                 _analysis.FormError = StringTable.GetString(940610)
                 GoTo VarError
             End If
@@ -365,18 +365,18 @@ Namespace Reporting
                 WriteSummaryPage()
             End If
 
-            ' The Cox sections and the Poisson table are skipped when ReportType is 0, even if
+            ' The Cox sections and the stepwise table are skipped when ReportType is 0, even if
             ' their cells are set.
             If _chartSeries(30).pDataValue(0) <> 0 And _analysis.ReportType <> 0 Then
                 WriteCoxSections()
             End If
 
             If _chartSeries(31).pDataValue(0) <> 0 And _analysis.ReportType <> 0 Then
-                WritePoissonTable()
+                WriteStepwiseTable()
             End If
 
             If _chartSeries(23).pDataValue(0) <> 0 Then
-                WritePoissonSections()
+                WriteRegressionCoefficients()
             End If
 
             If _chartSeries(25).pDataValue(0) <> 0 Then
@@ -426,7 +426,7 @@ Namespace Reporting
                 BuildSummaryReport()
             End If
 
-            ' The count is reset here, before the row and plot writers below. ResolveSettings runs
+            ' The count is reset here, before the row and plot writers below. WritePictureSection runs
             ' only if the count is above zero after them.
             _resultCount = 0
             If _chartSeries(32).pDataValue(0) <> 0 Then
@@ -458,7 +458,7 @@ Namespace Reporting
 
             If _resultCount > 0 Then
                 _document.FirstSectionTitle = 1
-                ReportPrinter.ResolveSettings(_resultCount, _termNames(13), 13, 13, 3, _labelNames, _sectionCount, _termNames, _rulers, _sections, _document)
+                ReportPrinter.WritePictureSection(_resultCount, _termNames(13), 13, 13, 3, _labelNames, _sectionCount, _termNames, _rulers, _sections, _document)
             End If
 
             ReportPrinter.ReserveSectionSlots(_axisPrecision, _sectionCount, _sections, _termNames)

@@ -57,11 +57,11 @@ Partial Friend NotInheritable Class CoxReportBuilder
         ReportPrinter.WriteCells(StringTable.GetString(959022), 0, _analysis.StrataCount, 0, StringTable.GetString(959063), 0, _analysis.NumDeaths + _analysis.NumCensored, 0, _document)
         ReportPrinter.WriteCells(StringTable.GetString(959104), 0, _analysis.IndependentCount, 0, StringTable.GetString(959127), 0, _model.NumActiveXs, 0, _document)
         ReportPrinter.WriteCells(StringTable.GetString(959166), 0, _analysis.MaxIterations, 0, StringTable.GetString(809744), 0, _model.Iterations, 0, _document)
-        ReportPrinter.WriteCells(StringTable.GetString(950035), 0, _analysis.MaxStepHalvings, 0, StringTable.GetString(959193), 0, _analysis.IterationLimit, _columnGap, _document)
+        ReportPrinter.WriteCells(StringTable.GetString(950035), 0, _analysis.MaxStepHalvings, 0, StringTable.GetString(959193), 0, _analysis.IterationLimit, _numberFormat, _document)
 
-        ReportPrinter.WriteCells(StringTable.GetString(959230), 0, _analysis.ConvergenceZero, 0, StringTable.GetString(950324), 0, _analysis.StepHalvings, _columnGap, _document)
+        ReportPrinter.WriteCells(StringTable.GetString(959230), 0, _analysis.ConvergenceZero, 0, StringTable.GetString(950324), 0, _analysis.StepHalvings, _numberFormat, _document)
 
-        ReportPrinter.WriteCells(StringTable.GetString(959267), 0, _analysis.ConvergenceCriterion, 0, StringTable.GetString(950420), 0, _model.Convergence, _columnGap, _document)
+        ReportPrinter.WriteCells(StringTable.GetString(959267), 0, _analysis.ConvergenceCriterion, 0, StringTable.GetString(950420), 0, _model.Convergence, _numberFormat, _document)
 
         ' The first caption is chosen once the iteration count has reached IterationLimit, and the
         ' second otherwise.
@@ -70,7 +70,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
         Else
             _caption = StringTable.GetString(950532)
         End If
-        ReportPrinter.WriteCells(StringTable.GetString(959300), 0, ValueFormatter.FormatValue(_analysis.LogLike, _labels(6)), _columnGap, StringTable.GetString(959341), 0, _caption, 0, _document)
+        ReportPrinter.WriteCells(StringTable.GetString(959300), 0, ValueFormatter.FormatValue(_analysis.LogLike, _labels(6)), _numberFormat, StringTable.GetString(959341), 0, _caption, 0, _document)
 
         Call ReportPrinter.WriteBlankLine(_document)
 
@@ -97,11 +97,11 @@ Partial Friend NotInheritable Class CoxReportBuilder
                 ReportPrinter.WriteSectionTitle(StringTable.GetString(866320), 0, _document)
 
                 ReportPrinter.ApplyFormatting(_document, 1, 1)
-                ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(959378), 0, "", 0, "", 0, _document)
-                ReportPrinter.Invoke("", 0, "", 0, "", 0, StringTable.GetString(959395), 0, "", 0, "", 0, _document)
-                ReportPrinter.Invoke(StringTable.GetString(950907), 0, "", 0, StringTable.GetString(950943), 0, StringTable.GetString(950567), 0, StringTable.GetString(799954), 0, "", 0, _document)
+                ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(959378), 0, "", 0, "", 0, _document)
+                ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(959395), 0, "", 0, "", 0, _document)
+                ReportPrinter.WriteRow(StringTable.GetString(950907), 0, "", 0, StringTable.GetString(950943), 0, StringTable.GetString(950567), 0, StringTable.GetString(799954), 0, "", 0, _document)
 
-                ReportPrinter.Invoke(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(843034), 0, _
+                ReportPrinter.WriteRow(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(843034), 0, _
                  StringTable.GetString(959416), 0, StringTable.GetString(799963), 0, "", 0, _document)
                 Call ReportPrinter.ApplyFormatting(_document, 0, 0)
             End If
@@ -121,7 +121,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
                 ' example, LogLike = -100 and LogLike0 = -112 give 2 × 12 = 24 on
                 ' NumActiveXs degrees of freedom.
                 _chiSquare = 2.0# * Math.Abs(_analysis.LogLike - _analysis.LogLike0)
-                _pValue = 1.0# - NormalDistribution.ComputeLogRatio(_chiSquare, _degreesFreedom)
+                _pValue = 1.0# - NormalDistribution.ChiSquareCdf(_chiSquare, _degreesFreedom)
                 _cellValues(4) = ValueFormatter.FormatValue(_chiSquare, _labels(3))
                 _cellValues(5) = ValueFormatter.FormatValue(_pValue, _labels(5))
             ElseIf _termIndex = _analysis.DataSet.NumTerms + 1 Then
@@ -137,7 +137,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
                 ' Each term's log-likelihood is compared with the full model's LogLike,
                 ' using that term's own NumDF.
                 _chiSquare = 2.0# * Math.Abs(_analysis.DataSet.Terms(_termIndex).LogLike - _analysis.LogLike)
-                _pValue = 1.0# - NormalDistribution.ComputeLogRatio(_chiSquare, _degreesFreedom)
+                _pValue = 1.0# - NormalDistribution.ChiSquareCdf(_chiSquare, _degreesFreedom)
                 _cellValues(4) = ValueFormatter.FormatValue(_chiSquare, _labels(3))
                 _cellValues(5) = ValueFormatter.FormatValue(_pValue, _labels(5))
             End If
@@ -146,9 +146,9 @@ Partial Friend NotInheritable Class CoxReportBuilder
             ' next line under a blank first cell. _lineCount still counts this as one row.
             If Len(_cellValues(1)) > _analysis.MaxLabelLength Then
                 ReportPrinter.WriteCells(_cellValues(1), 0, _document)
-                ReportPrinter.Invoke("", 0, _cellValues(2), 0, _cellValues(3), _columnGap, _cellValues(4), _columnGap, _cellValues(5), _columnGap, _cellValues(6), _columnGap, _document)
+                ReportPrinter.WriteRow("", 0, _cellValues(2), 0, _cellValues(3), _numberFormat, _cellValues(4), _numberFormat, _cellValues(5), _numberFormat, _cellValues(6), _numberFormat, _document)
             Else
-                ReportPrinter.Invoke(_cellValues(1), 0, _cellValues(2), _columnGap, _cellValues(3), _columnGap, _cellValues(4), _columnGap, _cellValues(5), _columnGap, _cellValues(6), _columnGap, _document)
+                ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), _numberFormat, _cellValues(3), _numberFormat, _cellValues(4), _numberFormat, _cellValues(5), _numberFormat, _cellValues(6), _numberFormat, _document)
             End If
             ' Resetting the count makes the next pass reprint the headings. The reset is skipped
             ' from the last term onward, so the closing full-model row never starts a page by

@@ -9,7 +9,7 @@ Namespace Reporting
 		''' CoxReportBuilder reads and writes them directly, and renaming one means updating each
 		''' part that uses it.
 		''' </summary>
-		Private _scratchValue As Double
+		Private _sheetValue As Double
 		Private _lowerLimit As Double
 		Private _upperLimit As Double
 
@@ -20,13 +20,13 @@ Namespace Reporting
 		''' the Integer range throws OverflowException.
 		''' </summary>
 		Private _rowCount2 As Integer
-		Private _columnCount As Integer
+		Private _bestTerm As Integer
 		Private _analysis As Cox.RegressionProject
 
 		Private _outputIndex As Integer
 		Private _censorCode As Integer
 		Private _chiSquare As Double
-		Private _stepSize As Double
+		Private _waldPValue As Double
 		Private _rowsPerPage As Integer
 		''' <summary>
 		''' Arrays declared without bounds stay Nothing until ReDim sizes them, so indexing them or
@@ -38,13 +38,13 @@ Namespace Reporting
 		Private _chiSquare2 As Double
 		Private _categoryText As String
 		Private _primaryFactors() As Factors.FactorType
-		Private _columnGap As Integer
-		Private _covariateCount As Integer
+		Private _numberFormat As Integer
+		Private _decimalsChoice As Integer
 		Private _labels() As String
 		Private _censorCount As Integer
 		Private _eventCount As Integer
 		Private _degreesFreedom As Double
-		Private _strataIndex As Integer
+		Private _dfIndex As Integer
 		Private _pageIndex As Integer
 		Private _expBase As Double
 		Private _expLower As Double
@@ -60,18 +60,18 @@ Namespace Reporting
 		Private _currentIndex As Integer
 		Private _covariateIndex As Integer
 		Private _headerRows As Integer
-		Private _decimalPlaces As Integer
-		Private _legendPosition As Integer
+		Private _parseStatus As Integer
+		Private _blockSize As Integer
 		Private _primaryScatterInput As ReportTypes.ScatPlotInType
 		Private _secondaryScatterInput As ReportTypes.ScatPlotInType
-		Private _plotWidth As Integer
-		Private _plotHeight As Integer
-		Private _marginLeft As Integer
-		Private _marginTop As Integer
+		Private _removedTerm As Integer
+		Private _logRowCount As Integer
+		Private _factorVarIndex As Integer
+		Private _blockStart As Integer
 		Private _catIndex As Integer
 		Private _factorIndex As Integer
-		Private _seriesCount As Integer
-		Private _pointCount As Integer
+		Private _includedXCount As Integer
+		Private _candidateDfCount As Integer
 		Private _rowIndex2 As Integer
 		Private _rowIndex As Integer
 		Private _labelIndex As Integer
@@ -79,32 +79,32 @@ Namespace Reporting
 		Private _previousValue As Double
 		Private _lineCount As Integer
 		Private _logLikelihood As Double
-		Private _degreesOfFreedom As Integer
-		Private _stratumCount As Integer
-		Private _tiesCount As Integer
-		Private _riskSetSize As Integer
-		Private _outputFileName As String
-		Private _exportFormat As Integer
+		Private _lastIndex As Integer
+		Private _maxVarNo As Integer
+		Private _logCapacity As Integer
+		Private _sheetRowCount As Integer
+		Private _modelEquation As String
+		Private _missingCount As Integer
 		Private _model As Cox.CoxModelType
 		Private _secondaryCoxModel As Cox.CoxModelType
 		Private _referenceCoxModel As Cox.CoxModelType
 		Private _rowCount As Integer
-		Private _randomSeed As Integer
+		Private _stepIndex As Integer
 		Private _foldCount As Integer
-		Private _minimumCount As Integer
+		Private _labelCount As Integer
 		Private _maximumCount As Integer
 		Private _resultCount As Integer
-		Private _decimalDigits As Integer
+		Private _dataRowCount As Integer
 		Private _columnIndex2 As Integer
 		Private _chartSeries() As ReportTypes.CellRecord
 		Private _records() As Cox.CoxRegDataType
 		Private _headerRow() As Object
 		Private _footerValues() As Object
-		Private _poissonIndex As Integer
-		Private _poissonDetails() As PoissonModels.PoisSSDetType
+		Private _addedTerm As Integer
+		Private _stepwiseDetails() As PoissonModels.PoisSSDetType
 		Private _sampleCountTotal As Integer
 		Private _pValue As Double
-		Private _poissonSummaries() As PoissonModels.PoisSSSumType
+		Private _stepwiseSummaries() As PoissonModels.PoisSSSumType
 		Private _adjustedValue As Double
 		Private _expectedCounts() As Double
 
@@ -129,8 +129,8 @@ Namespace Reporting
 		Private _axisPrecision As Integer
 		Private _gridColumns As Integer
 
-		Private _gridRows As Integer
-		Private _tableRowCount As Integer
+		Private _swapMade As Integer
+		Private _replacementTerm As Integer
 		Private _startTime As Double
 		Private _layoutSettings As ReportTypes.AxisSettingsType
 		Private _termIndex As Integer
@@ -145,14 +145,14 @@ Namespace Reporting
 		Private _groupLabels() As String
 		Private _labelNames() As String
 		Private _cellFormats() As Object
-		Private _columnWidths() As Integer
+		Private _varNumbers() As Integer
 		Private _caption2 As String
-		Private _extraValues() As Object
+		Private _recordValues() As Object
 		Private _auxiliaryFactors() As Factors.FactorType
 		Private _summaryValues() As Object
 		Private _footnote As String
 
-		Private _residualVariance As Double
+		Private _zValue As Double
 
 
 		'DEFAULT CONSTRUCTOR

@@ -80,7 +80,7 @@ Partial Friend NotInheritable Class CurveFitter
         FitSettings.FPT.rt1 = 52
         ' This is single-precision machine epsilon, 2^-23.
         Epsilon = 0.0000001192093
-        CellValuesA = New Object(ReportSettings.ActiveSkin) {}
+        CellValuesA = New Object(ReportSettings.SheetColumnCount) {}
         ' This leaves room past the last parameter. The highest label index used is ParamTotal +
         ' 1, at most 2 * NumWaves + 2, so 3 waves give 10 slots for at most 8 labels.
         ColumnCount = 2 * FitSettings.T.NumWaves + 4
@@ -122,14 +122,14 @@ Partial Friend NotInheritable Class CurveFitter
 
         'Analysis
         Me.SelectedIndex = SpecParser.ReadFirstValue(1, TableRows(1).ParagraphValues(0))
-        FitSettings.FPT.LabY = CellWriter.ComputeLimit(LastRow, 0, 0, SelectedIndex)
+        FitSettings.FPT.LabY = CellWriter.GetVariableName(LastRow, 0, 0, SelectedIndex)
         ' The panel index is zero-based, and the 1 is added so it indexes the 1-based ModelNames
         ' list.
         FitSettings.FPT.YTransNo = TableRows(2).ParagraphValues(0) + 1
         FitSettings.FPT.LabTranY = ValueFormatter.ResolveLabel(0, ModelNames(FitSettings.FPT.YTransNo), StringTable.GetString(3922), FitSettings.FPT.LabY)
 
         Me.TrendCode = SpecParser.ReadFirstValue(1, TableRows(3).ParagraphValues(0))
-        FitSettings.FPT.LabX = CellWriter.ComputeLimit(LastRow, 0, 0, TrendCode)
+        FitSettings.FPT.LabX = CellWriter.GetVariableName(LastRow, 0, 0, TrendCode)
         ' The X side always uses code 6, and its transformed label is the raw label. When Y also
         ' uses 6, the transformed-scale outputs are switched off further down.
         FitSettings.FPT.XTransNo = 6
@@ -363,7 +363,7 @@ Partial Friend NotInheritable Class CurveFitter
             FitSettings.FPT.Labels.YVarDataType = CellWriter.GetDataKind(Me.SelectedIndex)
 
             With TableRows(PlPtr)
-                Call GroupUpdater.UpdateGroup(FitSettings, MeanVector, VectorB, .ParagraphValues(0), OwnerPanel)
+                Call GroupUpdater.DoPlot(FitSettings, MeanVector, VectorB, .ParagraphValues(0), OwnerPanel)
             End With
         End If
         ProgressReporter.DoEvents()
@@ -392,7 +392,7 @@ Partial Friend NotInheritable Class CurveFitter
 
 
             With TableRows(PlPtr)
-                Call GroupUpdater.UpdateGroup(FitSettings, MeanVector, XVals, .ParagraphValues(0), OwnerPanel)
+                Call GroupUpdater.DoPlot(FitSettings, MeanVector, XVals, .ParagraphValues(0), OwnerPanel)
             End With
         End If
         ProgressReporter.DoEvents()
@@ -561,7 +561,7 @@ Partial Friend NotInheritable Class CurveFitter
         ' Plot settings are resolved only when at least one plot was written.
         If FitSettings.FPT.NumPlots > 0 Then
             TableFormat.FirstSectionTitle = 1
-            Call ReportPrinter.ResolveSettings(FitSettings.FPT.NumPlots, SectionNames(17), 17, 18, 8, FitSettings.WmfName, SectionRowCount, SectionNames, RulerTypes, SectionList, TableFormat)
+            Call ReportPrinter.WritePictureSection(FitSettings.FPT.NumPlots, SectionNames(17), 17, 18, 8, FitSettings.WmfName, SectionRowCount, SectionNames, RulerTypes, SectionList, TableFormat)
         End If
         ProgressReporter.DoEvents()
 

@@ -47,8 +47,8 @@ Partial Friend NotInheritable Class CurveFitter2
         ' This value equals 2^-23, the single-precision machine epsilon.
         ConvergenceTol = 0.0000001192093
 
-        ReDim ResultRows(ReportSettings.ActiveSkin)
-        ReDim ValueSet(ReportSettings.ActiveSkin)
+        ReDim ResultRows(ReportSettings.SheetColumnCount)
+        ReDim ValueSet(ReportSettings.SheetColumnCount)
         ' All parameter arrays below are sized 0..SignCount, that is 0..11.
         SignCount = 11
         ReDim RowLabels(SignCount)
@@ -71,7 +71,7 @@ Partial Friend NotInheritable Class CurveFitter2
         On Error GoTo BadStuff
 
         ' Check for Data and Get Data
-        ValueTools.CheckForData(LastMode, Messages)
+        ValueTools.LoadLabels(LastMode, Messages)
         ' A stored 1 maps to FormatMode 0, and any other value maps to 2.
         FormatMode = CInt(ParamRecords(53).ParagraphValues(0))
         If FormatMode = 1 Then
@@ -85,7 +85,7 @@ Partial Friend NotInheritable Class CurveFitter2
         Decimals = CInt(ParamRecords(52).ParagraphValues(0))
 
         With FitType.FPT
-            .LabY = CellWriter.ComputeLimit(Decimals, 0, 0, LabelIndex)
+            .LabY = CellWriter.GetVariableName(Decimals, 0, 0, LabelIndex)
             ' The stored setting is zero-based, and the +1 makes it index Descriptions(1..7). A
             ' setting of 0 gives 1, and a setting of 6 gives 7. A setting outside 0..6 indexes
             ' past the filled descriptions.
@@ -97,7 +97,7 @@ Partial Friend NotInheritable Class CurveFitter2
         ParamLow = SpecParser.ReadFirstValue(1, ParamRecords(3).ParagraphValues(0))
 
         With FitType.FPT
-            .LabX = CellWriter.ComputeLimit(Decimals, 0, 0, ParamLow)
+            .LabX = CellWriter.GetVariableName(Decimals, 0, 0, ParamLow)
             .XTransNo = CInt(ParamRecords(4).ParagraphValues(0) + 1) 'X Transformation Number
             .LabTranX = ValueFormatter.ResolveLabel(0, Descriptions(.XTransNo), StringTable.GetString(3922), .LabX)
         End With
@@ -470,7 +470,7 @@ Partial Friend NotInheritable Class CurveFitter2
 
         If FitType.FPT.NumPlots > 0 Then
             Report.FirstSectionTitle = 1
-            ReportPrinter.ResolveSettings(FitType.FPT.NumPlots, Messages(17), 17, 18, 8, FitType.WmfName, SectionTotal, Messages, Rulers, Sections, Report)
+            ReportPrinter.WritePictureSection(FitType.FPT.NumPlots, Messages(17), 17, 18, 8, FitType.WmfName, SectionTotal, Messages, Rulers, Sections, Report)
         End If
 
         ProgressReporter.DoEvents()

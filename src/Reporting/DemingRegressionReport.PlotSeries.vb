@@ -52,7 +52,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
         Next I2
         ' NumRows tells the plot writer how many of the filled slots to use.
         PlotParameters.NumRows = Regression.Group(I1).N
-        PlotParameters.EditInteractive = CInt(FormatTable(109).Head(0))
+        PlotParameters.EditInteractive = CInt(FormatTable(109).Values(0))
 
         ' A Resid value outside the four kinds leaves ResidLabel unset and the y label unchanged.
         Dim ResidLabel As String
@@ -103,7 +103,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
         PlotParameters.ShowNoInt = FormatTable(108).ShowNoInt
         ' The status message uses the finished axis labels, so it must follow both Select blocks.
         PlotParameters.OutMsg = StringTable.GetString(1002167) & PlotParameters.Labels.Y & StringTable.GetString(560752) & PlotParameters.Labels.X
-        PlotWriter2.WritePlot(PlotParameters, Arr, Section3Row, Section3Headers, FormatTable(108).Head(0), Panel)
+        PlotWriter2.WritePlot(PlotParameters, Arr, Section3Row, Section3Headers, FormatTable(108).Values(0), Panel)
     End Sub
 
     '*************************************
@@ -140,7 +140,7 @@ Partial Friend NotInheritable Class DemingRegressionReport
         End Select
         Dim T As String
         T = StringTable.GetString(917920) & XL
-        Call PlotRenderer.CreateHistogram("", FormatTable(111).Head(0), CInt(FormatTable(112).Head(0)), FormatTable(111).MultiSubType, Section3Row, Section3Headers, Regression.Group(I1).N, DD, T, XL, Panel)
+        Call PlotRenderer.CreateHistogram("", FormatTable(111).Values(0), CInt(FormatTable(112).Values(0)), FormatTable(111).MultiSubType, Section3Row, Section3Headers, Regression.Group(I1).N, DD, T, XL, Panel)
     End Sub
 
     '****************************************
@@ -202,27 +202,27 @@ Partial Friend NotInheritable Class DemingRegressionReport
                                 Case 1
                                     ' Values go back to the sheet row recorded for each point, so
                                     ' rows outside this group are not touched here.
-                                    CellWriter.AddWeighted(.YPred_Data(I2), .Row(I2), Storage.SV(I3).FCol)
+                                    CellWriter.WriteNumber(.YPred_Data(I2), .Row(I2), Storage.SV(I3).FCol)
                                 Case 2
-                                    CellWriter.AddWeighted(.YPredSE_Data(I2), .Row(I2), Storage.SV(I3).FCol)
+                                    CellWriter.WriteNumber(.YPredSE_Data(I2), .Row(I2), Storage.SV(I3).FCol)
                                 Case 3
-                                    CellWriter.AddWeighted(.YPredLCL_Data(I2), .Row(I2), Storage.SV(I3).FCol)
+                                    CellWriter.WriteNumber(.YPredLCL_Data(I2), .Row(I2), Storage.SV(I3).FCol)
                                 Case 4
-                                    CellWriter.AddWeighted(.YPredUCL_Data(I2), .Row(I2), Storage.SV(I3).FCol)
+                                    CellWriter.WriteNumber(.YPredUCL_Data(I2), .Row(I2), Storage.SV(I3).FCol)
                                 Case 5
-                                    CellWriter.AddWeighted(.Xhat(I2), .Row(I2), Storage.SV(I3).FCol)
+                                    CellWriter.WriteNumber(.Xhat(I2), .Row(I2), Storage.SV(I3).FCol)
                                 Case 6
-                                    CellWriter.AddWeighted(.Yhat(I2), .Row(I2), Storage.SV(I3).FCol)
+                                    CellWriter.WriteNumber(.Yhat(I2), .Row(I2), Storage.SV(I3).FCol)
                                 Case 7
-                                    CellWriter.AddWeighted(.XResid(I2), .Row(I2), Storage.SV(I3).FCol)
+                                    CellWriter.WriteNumber(.XResid(I2), .Row(I2), Storage.SV(I3).FCol)
                                 Case 8
-                                    CellWriter.AddWeighted(.YResid(I2), .Row(I2), Storage.SV(I3).FCol)
+                                    CellWriter.WriteNumber(.YResid(I2), .Row(I2), Storage.SV(I3).FCol)
                                 Case 9
-                                    CellWriter.AddWeighted(.RawYResid(I2), .Row(I2), Storage.SV(I3).FCol)
+                                    CellWriter.WriteNumber(.RawYResid(I2), .Row(I2), Storage.SV(I3).FCol)
                                 Case 10
-                                    CellWriter.AddWeighted(.WeightedResid(I2), .Row(I2), Storage.SV(I3).FCol)
+                                    CellWriter.WriteNumber(.WeightedResid(I2), .Row(I2), Storage.SV(I3).FCol)
                                 Case 11
-                                    CellWriter.AddWeighted(.Weights(I2), .Row(I2), Storage.SV(I3).FCol)
+                                    CellWriter.WriteNumber(.Weights(I2), .Row(I2), Storage.SV(I3).FCol)
                             End Select
                         End If
                     Next I3

@@ -27,7 +27,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
         ReportPrinter.ApplyFormatting(_heWriter, 1, 1)
         ReportPrinter.WriteSectionTitle(_messages(2), 0, _heWriter)
         ReportPrinter.ApplyTabStops(_rulers(3), _heWriter)
-        ReportPrinter.Invoke(_messages(16), 0, "Eigenvalue", 0, "Percent", 0, "Cumulative Percent", 0, "", 0, _heWriter)
+        ReportPrinter.WriteRow(_messages(16), 0, "Eigenvalue", 0, "Percent", 0, "Cumulative Percent", 0, "", 0, _heWriter)
         ReportPrinter.ApplyFormatting(_heWriter, 0, 0)
     End Sub
 
@@ -106,7 +106,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
     Private Sub WritePlots()
         If _plotCount <= 0 Then Exit Sub
         _heWriter.FirstSectionTitle = 1
-        ReportPrinter.ResolveSettings(_plotCount, _messages(15), 4, 4, 1, _plotNames, _sectionIndex, _messages, _rulers, _sectionList, _heWriter)
+        ReportPrinter.WritePictureSection(_plotCount, _messages(15), 4, 4, 1, _plotNames, _sectionIndex, _messages, _rulers, _sectionList, _heWriter)
         _plotCount = 0
         ReDim _plotNames(0)
     End Sub

@@ -220,7 +220,7 @@ Partial Module EigenSolver
                                 ' The probability depends on q, the number of groups and the error
                                 ' degrees of freedom. Without a positive MSE, column 7 stays
                                 ' empty.
-                                Dim qProb As Double = NormalDistribution.AdjustThreshold(q, cell.GroupCount, cell.ErrorDF)
+                                Dim qProb As Double = NormalDistribution.RangeUpperTailProbability(q, cell.GroupCount, cell.ErrorDF)
 
                                 s(7) = ValueFormatter.FormatValue(qProb, StringTable.GetString(562018))
                             Else
@@ -290,10 +290,10 @@ Partial Module EigenSolver
                             s(6) = ValueFormatter.FormatValue(cell.PairProbs(i, i2), cell.ProbFormat)
 
                             If Len(s(1)) <= cell.LabelWidth Then
-                                Call ReportPrinter.Invoke(s(1), 0, s(2), 0, s(3), 0, s(4), 0, s(5), 0, s(6), 0, report)
+                                Call ReportPrinter.WriteRow(s(1), 0, s(2), 0, s(3), 0, s(4), 0, s(5), 0, s(6), 0, report)
                             Else
                                 Call ReportPrinter.WriteCells(s(1), 0, report)
-                                Call ReportPrinter.Invoke("", 0, s(2), 0, s(3), 0, s(4), 0, s(5), 0, s(6), 0, report)
+                                Call ReportPrinter.WriteRow("", 0, s(2), 0, s(3), 0, s(4), 0, s(5), 0, s(6), 0, report)
                             End If
                             If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit Then o = 0
                         End If

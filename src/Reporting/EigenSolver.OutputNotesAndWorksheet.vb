@@ -151,7 +151,7 @@ Partial Module EigenSolver
                     MyObs(j) = j
                 End If
             Else
-                MyObs(j) = DataTypeComparer.GetIndex(TStat.ObsValues(j))
+                MyObs(j) = MathHelper.ReadDouble(TStat.ObsValues(j))
             End If
         Next
 
@@ -208,7 +208,7 @@ Partial Module EigenSolver
         Next
 
         TStat.Decimals = Decimals
-        TStat.LevelText = ValueFormatter.FormatLevel(Cells(FormatRow).ParagraphValues(0), Decimals)
+        TStat.LevelText = ValueFormatter.GetFormat(Cells(FormatRow).ParagraphValues(0), Decimals)
 
         Select Case FactorCnt
             Case 1

@@ -99,7 +99,7 @@ Partial Friend NotInheritable Class ExperimentReport
             If (RowCounter Mod 20 = 0) Then
                ProgressReporter.DoEvents()
             End If
-            CellWriter.AddWeighted(Scores(RowCounter), OriginalIndex(RowCounter), LevelIndex)
+            CellWriter.WriteNumber(Scores(RowCounter), OriginalIndex(RowCounter), LevelIndex)
          Next RowCounter
          Level = 1
       End If
@@ -120,7 +120,7 @@ Partial Friend NotInheritable Class ExperimentReport
       ReDim Matrix(ExperimentCount, Offset)
       ReDim Grid(ExperimentCount, Offset)
       RowCountN = 0
-      ReDim RawValues(ReportSettings.ActiveSkin)
+      ReDim RawValues(ReportSettings.SheetColumnCount)
       RowCounter = 0
       For Index = 1 To ExperimentCount
          If (Index Mod 20 = 0) Then
@@ -212,7 +212,7 @@ Partial Friend NotInheritable Class ExperimentReport
             Table(CharIndex, 1) = Grid(1, CharIndex)
             Table(CharIndex, 2) = Grid(2, CharIndex)
          End If
-         ColumnWriter.FormatLevels(CharIndex, 2, Table, FactorsByIndex(CharIndex).Var)
+         ColumnWriter.StoreLevels(CharIndex, 2, Table, FactorsByIndex(CharIndex).Var)
          ' The check is repeated after FormatLevels, against the Table entries as they stand then.
          If Table(CharIndex, 1) > Table(CharIndex, 2) Then
             For RowCounter = 1 To ExperimentCount

@@ -104,7 +104,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
 				' column.
 				If (ItemIndex <= NumCols) Then
 					If SelectionFlags(ColIndex) = 1 Then
-						Call CellWriter.AddWeighted(ScoreMatrix(ColIndex, ItemIndex), ColIndex, FactorsFull(ItemIndex).Var.VarNo)
+						Call CellWriter.WriteNumber(ScoreMatrix(ColIndex, ItemIndex), ColIndex, FactorsFull(ItemIndex).Var.VarNo)
 					Else
 						Call CellWriter.AddText("", ColIndex, FactorsFull(ItemIndex).Var.VarNo)
 					End If
@@ -113,7 +113,7 @@ Partial Friend NotInheritable Class FactorAnalysisReport
 			For ItemIndex = 1 To LabelWidth
 				If (ItemIndex <= NumCols) Then
 					If SelectionFlags(ColIndex) = 1 Then
-						Call CellWriter.AddWeighted(ScoreMatrix(ColIndex, ItemIndex + NumCols), ColIndex, FactorsAux(ItemIndex).Var.VarNo)
+						Call CellWriter.WriteNumber(ScoreMatrix(ColIndex, ItemIndex + NumCols), ColIndex, FactorsAux(ItemIndex).Var.VarNo)
 					Else
 						Call CellWriter.AddText("", ColIndex, FactorsAux(ItemIndex).Var.VarNo)
 					End If
@@ -244,13 +244,13 @@ Partial Friend NotInheritable Class FactorAnalysisReport
 		Else
 			CutoffLower = 0.0
 		End If
-		' Clamping keeps every value passed to ComputeRatio at zero or above.
+		' Clamping keeps every value passed to FCdf at zero or above.
 		If (CutoffLower < 0.0) Then CutoffLower = 0.0
 		If (MinLimit < 0.0) Then MinLimit = 0.0
 		If (MaxLimit < 0.0) Then MaxLimit = 0.0
 		ResidualSum = MinLimit
 		TotalVariance = MaxLimit
-		DisplayScale = 1.0 - NormalDistribution.ComputeRatio(CutoffLower, ResidualSum, TotalVariance)
+		DisplayScale = 1.0 - NormalDistribution.FCdf(CutoffLower, ResidualSum, TotalVariance)
 	End Sub
 #End Region
 End Class

@@ -22,7 +22,7 @@ Partial Friend NotInheritable Class FactorReportBuilder
         Dim seed As Single = 0
         RandomSource.InitSeed(seed)
 
-        SetColumnLists()
+        InitRulers()
 
         ValueTools.LoadProcStrings(procNumber, ReportStrings)
 
@@ -136,7 +136,7 @@ Partial Friend NotInheritable Class FactorReportBuilder
             Next
         End If
 
-        ColumnWriter.AssignColumns(BreakParm, Factors, CellData, False, False, 0)
+        ColumnWriter.SetupBreaks(BreakParm, Factors, CellData, False, False, 0)
 
         ReportSettings.PageLayout.OutputWidth = 100
         ProgressReporter.DoEvents()

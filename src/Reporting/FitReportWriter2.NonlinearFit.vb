@@ -168,7 +168,7 @@ Var01:
                     'copy the .Jacobian, since it'll be modified before
                     'the inversion and solution step
                     For i = 1 To .FPT.NM
-                        ' SSCP is overwritten by ModSwp. Keeping the undamped matrix in Jacobian
+                        ' SSCP is overwritten by CholeskyDecomposeWithWork. Keeping the undamped matrix in Jacobian
                         ' lets each lambda retry start from it.
                         .Jacobian(i) = .SSCP(i)
                     Next
@@ -220,7 +220,7 @@ Var01:
                             ' Jacobian, so raising lambda never compounds. The NashPhi*lambda term
                             ' keeps a zero diagonal positive.
                             .SSCP(K) = (.Jacobian(K) * (1.0# + .Lambda)) + (.NashPhi * .Lambda)
-                            ' T0 starts as minus the gradient, and ModGVN replaces it with the
+                            ' T0 starts as minus the gradient, and CholeskySolveWithWork replaces it with the
                             ' solved direction.
                             .T0(j) = -.FPT.Gradient(j)
 
@@ -239,7 +239,7 @@ Var01:
 
                         'invert by a modified gauss method
                         'solution and inverse matrix is stored back in .SSCP()
-                        CurveFitRoutines.ModSwp(.FPT.NumParms, .FPT.CantCompute, .S, .FPT.FixedBound, .SSCP)
+                        CurveFitRoutines.CholeskyDecomposeWithWork(.FPT.NumParms, .FPT.CantCompute, .S, .FPT.FixedBound, .SSCP)
 
                         'Check for nonzero
                         If .FPT.CantCompute Then
@@ -256,7 +256,7 @@ Var01:
 
                             'solve the simultaneous equations
                             'solution is written into .T0()
-                            Call CurveFitRoutines.ModGVN(.FPT.NumParms, .FPT.NM, .S, .FPT.FixedBound, .SSCP, .T0)
+                            Call CurveFitRoutines.CholeskySolveWithWork(.FPT.NumParms, .FPT.NM, .S, .FPT.FixedBound, .SSCP, .T0)
 
                             'compute product of the gradient
                             '.FPT.Gradient and the
@@ -536,12 +536,12 @@ Var01:
                 Fit.FPT.Labels.XVar = Fit.FPT.Labels.X
                 Fit.FPT.Labels.YVar = Fit.FPT.Labels.Y
 
-                Fit.FPT.Labels.XVarDataType = CellWriter.CVarPtrData(Fit.XVar)
-                Fit.FPT.Labels.YVarDataType = CellWriter.CVarPtrData(Fit.YVar)
+                Fit.FPT.Labels.XVarDataType = CellWriter.GetDataType(Fit.XVar)
+                Fit.FPT.Labels.YVarDataType = CellWriter.GetDataType(Fit.YVar)
 
                 ProgressReporter.DoEvents()
                 'Print the plot
-                GroupUpdater.Ldmain3(Fit, Fit.XRaw, Fit.YRaw, Cells(EstInd).Values(0), _panelForm)
+                GroupUpdater.DoPlot(Fit, Fit.XRaw, Fit.YRaw, Cells(EstInd).Values(0), _panelForm)
                 ProgressReporter.DoEvents()
 
             End If
@@ -575,12 +575,12 @@ Var01:
 
                 ' Only transform number 6 keeps the variable's data kind, and every other
                 ' transform gets kind 0.
-                Fit.FPT.Labels.XVarDataType = CType(If(Fit.FPT.XTransNo = 6, CInt(CellWriter.CVarPtrData(Fit.XVar)), 0), DataTypes.DataKind)
-                Fit.FPT.Labels.YVarDataType = CType(If(Fit.FPT.YTransNo = 6, CInt(CellWriter.CVarPtrData(Fit.YVar)), 0), DataTypes.DataKind)
+                Fit.FPT.Labels.XVarDataType = CType(If(Fit.FPT.XTransNo = 6, CInt(CellWriter.GetDataType(Fit.XVar)), 0), DataTypes.DataKind)
+                Fit.FPT.Labels.YVarDataType = CType(If(Fit.FPT.YTransNo = 6, CInt(CellWriter.GetDataType(Fit.YVar)), 0), DataTypes.DataKind)
 
                 ProgressReporter.DoEvents()
                 'Print the plot
-                GroupUpdater.Ldmain3(Fit, Fit.XRaw, Fit.YTran, Cells(EstInd).Values(0), _panelForm)
+                GroupUpdater.DoPlot(Fit, Fit.XRaw, Fit.YTran, Cells(EstInd).Values(0), _panelForm)
                 ProgressReporter.DoEvents()
 
             End If

@@ -507,7 +507,7 @@ Partial Friend NotInheritable Class FitReportWriter2
             Dim rulers(1) As ReportTypes.RulerType
             ReportPrinter.SetRulerSixTabStops(rulers(1), 7, 0.5, 2, 3, 4.1, 4.9, 5.75, 6.6, 0, 0, 0, 3, 0, 0, 0)
 
-            ReportPrinter.ResolveSettings(plotCount, StringTable.GetString(812138), 17, 18, 1, plotFiles, fits(best).SectionCount, Names, rulers, fits(best).SectionList, _report)
+            ReportPrinter.WritePictureSection(plotCount, StringTable.GetString(812138), 17, 18, 1, plotFiles, fits(best).SectionCount, Names, rulers, fits(best).SectionList, _report)
         End If
 
         ReportPrinter.ReserveSectionSlots(initFits(best).StoreFlag, initFits(best).SectionCount, initFits(best).SectionList, Names)
@@ -545,7 +545,7 @@ Completed:
     Private Sub PrepareFitDataAndRange(ByRef fit As FitModels.CFitType)
         'quick check for no time data for reexpressing data
         Dim errorRow As Integer
-        Dim values(ReportSettings.ActiveSkin) As Object
+        Dim values(ReportSettings.SheetColumnCount) As Object
         CurveFitRoutines.PrepareFitData(fit.FPT, fit.Vt, values, fit.ResidTran, fit.PredVal, fit.XPwr, fit.ResidRaw, fit.XTran, fit.YTran, fit.XRaw, fit.YRaw, errorRow)
         ' An empty range spec is replaced by the default and written back into the shared cell, so
         ' later runs see that default.
@@ -574,7 +574,7 @@ Completed:
     ''' </summary>
     Private Sub CompareFits(ByRef fit As FitModels.CFitType, ByRef initFit As FitModels.CFitType)
         Dim errorRow As Integer
-        Dim values(ReportSettings.ActiveSkin) As Object
+        Dim values(ReportSettings.SheetColumnCount) As Object
         'Calculator for the residuals
         PrepareFitData(fit, _
                 initFit, _

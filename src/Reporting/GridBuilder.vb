@@ -86,7 +86,7 @@ Partial Friend NotInheritable Class GridBuilder
 						End If
 						_linesOnPage = _linesOnPage + 1
 
-						ReportPrinter.Invoke( _
+						ReportPrinter.WriteRow( _
 							Labels(23), _
 							0, _
 							RowNames(_sectionIndex), _
@@ -152,7 +152,7 @@ Partial Friend NotInheritable Class GridBuilder
 				' passes the deviation test whenever the limit is positive.
 				If _centerY >= ReportSettings.Epsilon Then
 					ValueC = _legendWidth / _centerY
-					ValueE = 1.0# - NormalDistribution.ComputeRatio(ValueC, _lineStyle, RowVector(0) - _lineStyle - _sampleCount2 - 1)
+					ValueE = 1.0# - NormalDistribution.FCdf(ValueC, _lineStyle, RowVector(0) - _lineStyle - _sampleCount2 - 1)
 				Else
 					ValueC = 999.0#
 					ValueE = 0.0#
@@ -174,7 +174,7 @@ Partial Friend NotInheritable Class GridBuilder
 					End If
 					_linesOnPage = _linesOnPage + 1
 
-					ReportPrinter.Invoke( _
+					ReportPrinter.WriteRow( _
 						Labels(24), _
 						0, _
 						RowNames(_sectionIndex), _

@@ -79,12 +79,12 @@ Friend NotInheritable Partial Class GroupTableBuilder
 					ReDim parms.GroupName(1)
 
 					If _options.GroupVar > 0 Then _
-					   TextBlock.GroupLabel = CellWriter.ComputeLimit(Columns, 0, 0, ScatterPlots(1).PD.GroupVars(1))
+					   TextBlock.GroupLabel = CellWriter.GetVariableName(Columns, 0, 0, ScatterPlots(1).PD.GroupVars(1))
 
 					ProgressReporter.ResizeGroups(ScatterPlots(1).PD.NumGroups, ScatterPlots(1).PD.MaxGroupVars, ScatterPlots(1).PD.GroupVars, ScatterPlots(1).PD.NumGroupVars, _sections)
 					LastRow = 0
 					If ScatterPlots(1).PD.GroupVars(1) > 0 Then
-						Gap = _sections(PageNumber).LevelIndex(1)
+						Gap = _sections(PageNumber).VNum(1)
 						Tag = CellWriter.ComputeLabel(_sections(PageNumber).LevelValues(1), ActiveFactors(1), Rows, 0, "", CachedValue)
 
 						' Empty or null levels give an empty group name, string levels are used as

@@ -50,7 +50,7 @@ Partial Module GroupUpdater
                 Dim dVmax As Double = x / (group.Km + x)
                 Dim dKm As Double = -group.Vmax * x / ((group.Km + x) * (group.Km + x))
                 Dim alpha As Double = If(fit.Alpha > 0 AndAlso fit.Alpha < 1, fit.Alpha, 0.05)
-                halfWidth = Math.Abs(NormalDistribution.Difference(alpha / 2, group.MMCnt - 2)) * Math.Sqrt(dVmax * dVmax * group.VarVmax + dKm * dKm * group.VarKm)
+                halfWidth = Math.Abs(NormalDistribution.TQuantile(alpha / 2, group.MMCnt - 2)) * Math.Sqrt(dVmax * dVmax * group.VarVmax + dKm * dKm * group.VarKm)
             End If
         ElseIf fit.FPT.Model1 Is Nothing AndAlso Len(group.Mdl) > 0 Then
             ' A formula model (the general curve fit): its limits from the estimates' covariance
@@ -216,19 +216,7 @@ Partial Module GroupUpdater
         UpdatePlot(sp, points, fit.FPT.NumPlots, fit.WmfName, inString, panel)
     End Sub
 
-    Sub Ldmain3(ByRef fit As FitModels.CFitType, ByVal x() As Double, ByVal y() As Double, ByRef inString As String, ByRef panel As FENBEFEN.PanelFrm)
-        DoPlot(fit, x, y, inString, panel)
-    End Sub
-
-    Sub UpdateGroup(ByRef fit As FitModels.CFitType, ByVal x() As Double, ByVal y() As Double, ByRef inString As String, ByRef panel As FENBEFEN.PanelFrm)
-        DoPlot(fit, x, y, inString, panel)
-    End Sub
-
     Sub PlotFitResults(ByRef fit As FitModels.CFitType, ByVal x() As Double, ByVal y() As Double, ByRef inString As String, ByRef panel As FENBEFEN.PanelFrm)
-        DoPlot(fit, x, y, inString, panel)
-    End Sub
-
-    Sub WriteSubfunctionPlot(ByRef fit As FitModels.CFitType, ByVal x() As Double, ByVal y() As Double, ByRef inString As String, ByRef panel As FENBEFEN.PanelFrm)
         DoPlot(fit, x, y, inString, panel)
     End Sub
 

@@ -18,7 +18,7 @@ Partial Friend NotInheritable Class ImportForm
                 ProgressReporter.DoEvents()
                 AppContext.ActiveDocument.GetDataWindow().GetGrid().SuspendLayout()
                 _reader.OpenFile(FileHelper.FileMode.Input, _filePath, False)
-                AppContext.ActiveDocument.GetDataWindow().SetColumnCount(_varCount, 256)
+                AppContext.ActiveDocument.GetDataWindow().EnsureColumnCount(_varCount, 256)
                 ' Skips VarNamesRow observations, header lines included. VarNamesRow = 2 with
                 ' LinesPerObs = 3 skips 6 lines, and 0 skips none.
                 For klc = 1 To SourceFile.VarNamesRow
@@ -84,7 +84,7 @@ Partial Friend NotInheritable Class ImportForm
                     For ibit = 1 To _varCount
                         If SourceFile.ImportVar.Contains(ibit) Then
                             idx = Array.IndexOf(SourceFile.ImportVar, ibit)
-                            CellWriter.ConvertEtc(field(ibit), total, idx)
+                            CellWriter.WriteText(field(ibit), total, idx)
                         End If
                     Next ibit
                 Loop Until _reader.EndOfFile()

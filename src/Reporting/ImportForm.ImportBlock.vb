@@ -32,7 +32,7 @@ Partial Friend NotInheritable Class ImportForm
 			handleCreated = 1
 			
 			fileOpened = 0
-			openError = FileApi.OpenFile(hFile, 7, FileApi.ToAnsiPath(s_file))
+			openError = FileApi.OpenFile(hFile, 7, FileApi.ToFileName(s_file))
 			If openError <> 0 Then
 				System.Windows.Forms.Cursor.Current = Cursors.Default
 				If preview Then
@@ -105,7 +105,7 @@ Partial Friend NotInheritable Class ImportForm
 									SourceFile.ImportVar(j) = j
 								Next j
 							End If
-							AppContext.ActiveDocument.GetDataSheet().SetColumnCount(SourceFile.NumVarsToImport, 256)
+							AppContext.ActiveDocument.GetDataSheet().EnsureColumnCount(SourceFile.NumVarsToImport, 256)
 						ElseIf mode = 0 AndAlso _rowCount > _blockCount * 256 Then
 							Exit Do
 						End If
@@ -139,7 +139,7 @@ Partial Friend NotInheritable Class ImportForm
 										ElseIf j = 5 Then
 											CellWriter.SetColumnProperty(GetSpecialDataType(np), ImportModels.ChartColumnCodes.ConfigKey, np)
 											If GetSpecialDataType(np) = DataTypes.DataKind.Number Then
-												CellWriter.ApplyNumberFormat(np)
+												CellWriter.ResetColumnFormat(np)
 											End If
 										ElseIf j = 6 Then
 											CellWriter.SetColumnProperty(buf, ImportModels.ChartColumnCodes.Labels, np)

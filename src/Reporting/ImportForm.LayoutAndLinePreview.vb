@@ -52,7 +52,7 @@ Partial Friend NotInheritable Class ImportForm
         cbo.Items = New String() {StringTable.GetString(24271), StringTable.GetString(45176), StringTable.GetString(472657)}
 
         'Customize the cell types
-        FPSPreview.Skin = AppContext.ActiveDocument.SpreadSheetHandler().SpreadSkin().Skin
+        FPSPreview.Skin = AppContext.ActiveDocument.SpreadSheetHandler().GetSpread().Skin
         With FPSPreview_Sheet1
             .DefaultStyle.Font = FPSPreview.Font
             .ColumnHeader.DefaultStyle.Renderer = _headerRenderer
@@ -94,9 +94,9 @@ Partial Friend NotInheritable Class ImportForm
         MaxStep = 3
         Me.Text = StringTable.GetString(472674) & SourceFile.Name(3) & StringTable.GetString(327220)
 
-        Me.GB_DataPreview.LabelText = StringTable.GetString(472709) & ValueFormatter.CleanFileName(SourceFile.Name(6), False) & StringTable.GetString(472732)
+        Me.GB_DataPreview.LabelText = StringTable.GetString(472709) & ValueFormatter.Quote(SourceFile.Name(6), False) & StringTable.GetString(472732)
 
-        Me.HeadingPanel.LabelText = StringTable.GetString(472709) & ValueFormatter.CleanFileName(SourceFile.Name(6), False) & StringTable.GetString(472765)
+        Me.HeadingPanel.LabelText = StringTable.GetString(472709) & ValueFormatter.Quote(SourceFile.Name(6), False) & StringTable.GetString(472765)
 
         Select Case SourceFile.Type
             Case DataTypes._FileList.ASCII_Fixed, DataTypes._FileList.ASCII_Delimited

@@ -5,11 +5,6 @@ Namespace Reporting
 ''' </summary>
 Module LineStyles
 
-    ''' <summary>One part of an axis (see PlotShapeDrawer.DrawAxis).</summary>
-    Sub DrawFrame(ByVal part As Integer, ByRef axis As ScatterPlots.AxisParmsType, ByVal meta As ScatterPlots.MetaType, ByRef g As Graphics)
-        PlotShapeDrawer.DrawAxis(part, axis, meta, g)
-    End Sub
-
     ''' <summary>The size of the tick labels of an axis, at least minimumWidth wide.</summary>
     Sub ActuallyCalculateAxisText(ByRef axis As ScatterPlots.AxisParmsType, ByRef g As Graphics, ByVal minimumWidth As Double)
         Dim widest As String = ""
@@ -29,14 +24,6 @@ Module LineStyles
         PieChartRenderer.DrawExtraLines(direction, meta, numLines, lines, addEnds, verticalAxis, horizontalAxis, g)
     End Sub
 
-    Sub DrawMissingLines(ByVal rotated As Boolean, ByVal numLines As Integer, ByVal lines() As ScatterPlots.ActiveLineStructure, ByVal meta As ScatterPlots.MetaType, ByVal yAxis As ScatterPlots.AxisParmsType, ByVal xAxis As ScatterPlots.AxisParmsType, ByRef g As Graphics)
-        PlotShapeDrawer.DrawActiveLines(rotated, numLines, lines, meta, yAxis, xAxis, g)
-    End Sub
-
-    Sub DrawP3Labels(ByVal rotated As Boolean, ByVal comment As ScatterPlots.TextLineStructure, ByVal yAxis As ScatterPlots.AxisParmsType, ByVal xAxis As ScatterPlots.AxisParmsType, ByVal meta As ScatterPlots.MetaType, ByRef g As Graphics)
-        PlotShapeDrawer.DrawComment(rotated, comment, yAxis, xAxis, meta, g)
-    End Sub
-
     Sub DrawConnectSub(ByVal kind As Integer, ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer, ByVal line As ScatterPlots.LineGroupsStructure, ByRef g As Graphics)
         PlotShapeDrawer.DrawLegendLine(kind, x1, y1, x2, y2, line, g)
     End Sub
@@ -54,14 +41,14 @@ Module LineStyles
     ''' fills of the boxes it joins.
     ''' </summary>
     Function GetLineInfoBoxPlotFP(ByVal group As Integer, ByVal lines As ScatterPlots.LineGroupsStructure, ByVal fills As ScatterPlots.FillGroupsStructure) As ScatterPlots.LineStructure
-        Dim line As ScatterPlots.LineStructure = PlotShapeDrawer.SetActiveSliceBorder(group, lines)
+        Dim line As ScatterPlots.LineStructure = PlotShapeDrawer.GroupLine(group, lines)
         If lines.FormatSource = FENBEFEN.Enums._ObjectFormatSource.Group AndAlso fills.Group IsNot Nothing Then line.Fill = PlotShapeDrawer.ExtractFillGroup(group, fills).Fill
         Return line
     End Function
 
     ''' <summary>The same, with the color taken from the symbols the line joins.</summary>
     Function GetLineInfoBoxPlotFP(ByVal group As Integer, ByVal lines As ScatterPlots.LineGroupsStructure, ByVal symbols As ScatterPlots.SymbolGroupsStructure) As ScatterPlots.LineStructure
-        Dim line As ScatterPlots.LineStructure = PlotShapeDrawer.SetActiveSliceBorder(group, lines)
+        Dim line As ScatterPlots.LineStructure = PlotShapeDrawer.GroupLine(group, lines)
         If lines.FormatSource = FENBEFEN.Enums._ObjectFormatSource.Group AndAlso symbols.Group IsNot Nothing Then line.Fill = GetSymInfoBoxPlot(group, symbols).Fill
         Return line
     End Function

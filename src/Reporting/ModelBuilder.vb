@@ -141,7 +141,7 @@ Module ModelBuilder
         findText = StringTable.GetString(50054)
         replaceText = StringTable.GetString(37189)
         Dim extraText As String = StringTable.GetString(36888)
-        text = StringSplitter.ReplaceRepeated(text, findText, replaceText, extraText)
+        text = StringSplitter.ReplaceBetween(text, findText, replaceText, extraText)
         extraText = StringTable.GetString(37148)
         findText = StringTable.GetString(37189)
         replaceText = StringTable.GetString(36888)
@@ -181,8 +181,8 @@ Module ModelBuilder
 
             count = 0
             ' The default of 256 becomes the upper column bound and stays set after this call.
-            If (ReportSettings.ActiveSkin = 0) Then
-                ReportSettings.ActiveSkin = 256
+            If (ReportSettings.SheetColumnCount = 0) Then
+                ReportSettings.SheetColumnCount = 256
             End If
 
             For termIndex = 1 To termCount
@@ -194,8 +194,8 @@ Module ModelBuilder
                         MathHelper.Swap(firstColumn, lastColumn)
                     End If
 
-                    ' Ranges outside 1..ActiveSkin are dropped without an error.
-                    If (0 < firstColumn And lastColumn <= ReportSettings.ActiveSkin And firstColumn <= ReportSettings.ActiveSkin And lastColumn > 0) Then
+                    ' Ranges outside 1..SheetColumnCount are dropped without an error.
+                    If (0 < firstColumn And lastColumn <= ReportSettings.SheetColumnCount And firstColumn <= ReportSettings.SheetColumnCount And lastColumn > 0) Then
                         ' A range adds one entry per column, and all of them share the term's
                         ' reference and type. For example, 3..5 adds three entries.
                         For column = firstColumn To lastColumn
@@ -224,7 +224,7 @@ Module ModelBuilder
                 Else
                     ' In check mode this returns with errorText set and count holding the entries
                     ' parsed so far. Otherwise it raises error 33000 with that text.
-                    errorText = ValueFormatter.DescribeTerm(terms(termIndex), False) & StringTable.GetString(1169587)
+                    errorText = ValueFormatter.Quote(terms(termIndex), False) & StringTable.GetString(1169587)
                     If (checkOnly = True) Then
                         Return
                     End If
@@ -248,7 +248,7 @@ Module ModelBuilder
         ReDim factors(count)
         For termIndex = 1 To count
             factors(termIndex).Var.VarNo = columns(termIndex)
-            factors(termIndex).VarName = CellWriter.ComputeLimit(0, 0.0#, 0, factors(termIndex).Var.VarNo)
+            factors(termIndex).VarName = CellWriter.GetVariableName(0, 0.0#, 0, factors(termIndex).Var.VarNo)
             factors(termIndex).VarLabel = CellWriter.GetVarLabel(factors(termIndex).Var.VarNo)
 
             factors(termIndex).C_Type = termTypes(termIndex)
@@ -448,9 +448,9 @@ Module ModelBuilder
             model.TPos = 0
         End If
 
-        CellWriter.PrepareCategories(model.Vars(model.YPos))
+        CellWriter.PrepareFactor(model.Vars(model.YPos))
         For catIndex = 1 To model.NumCXVars
-            CellWriter.PrepareCategories(model.Vars(catIndex + model.NumNXVars))
+            CellWriter.PrepareFactor(model.Vars(catIndex + model.NumNXVars))
         Next catIndex
 
         ' VLab(0) holds the same fixed label that terms without variables get in SetupAxisLabels.

@@ -58,17 +58,17 @@ Namespace Reporting
 					ic = StringSplitter.SplitBlanks(c2, ind)
 				End If
 				V = 0
-				' An ActiveSkin of 0 is treated as 256 and written back to ReportSettings, so the
+				' A SheetColumnCount of 0 is treated as 256 and written back to ReportSettings, so the
 				' value persists for later calls. It caps the column numbers accepted.
-				If ReportSettings.ActiveSkin = 0 Then ReportSettings.ActiveSkin = 256
+				If ReportSettings.SheetColumnCount = 0 Then ReportSettings.SheetColumnCount = 256
 				For r = 1 To ic
 					ParseTermSpec(ind(r), lcol, rcol, xvalue, xtype, cVarsFound, errCol)
 					If lcol > 0 Then
 						' A reversed range is accepted and swapped.
 						If lcol > rcol Then MathHelper.Swap(lcol, rcol)
-						' Items whose columns fall outside 1..ActiveSkin are dropped without an
+						' Items whose columns fall outside 1..SheetColumnCount are dropped without an
 						' error.
-						If 0 < lcol And rcol <= ReportSettings.ActiveSkin And lcol <= ReportSettings.ActiveSkin And rcol > 0 Then
+						If 0 < lcol And rcol <= ReportSettings.SheetColumnCount And lcol <= ReportSettings.SheetColumnCount And rcol > 0 Then
 							' Every column in the range becomes its own factor with the same
 							' coding and reference, so columns 3 to 5 add three factors.
 							For cInterval = lcol To rcol
@@ -96,7 +96,7 @@ Namespace Reporting
 						' When an item has no column, LeaveOverlap returns the message in ErrorStr
 						' with V counting the factors so far. Otherwise error 33000 is raised with
 						' that message.
-						ErrorStr = ValueFormatter.ErrorText(ind(r), False) & StringTable.GetString(1169587)
+						ErrorStr = ValueFormatter.Quote(ind(r), False) & StringTable.GetString(1169587)
 						If LeaveOverlap Then Exit Sub
 						Err.Description = ErrorStr
 						Err.Raise(33000)
@@ -110,7 +110,7 @@ Namespace Reporting
 			ReDim F(V)
 			For Lin = 1 To V
 				F(Lin).Var.VarNo = varNos(Lin)
-				F(Lin).VarName = CellWriter.ComputeLimit(0, 0.0#, 0, F(Lin).Var.VarNo)
+				F(Lin).VarName = CellWriter.GetVariableName(0, 0.0#, 0, F(Lin).Var.VarNo)
 				F(Lin).VarLabel = CellWriter.VariableLabel(F(Lin).Var.VarNo)
 				F(Lin).C_Type = lev(Lin)
 				' Entries never assigned hold Nothing, whose Len is 0, so those factors get
@@ -178,12 +178,12 @@ Namespace Reporting
 					ic = StringSplitter.SplitBlanks(c2, ind)
 				End If
 				V = 0
-				If ReportSettings.ActiveSkin = 0 Then ReportSettings.ActiveSkin = 256
+				If ReportSettings.SheetColumnCount = 0 Then ReportSettings.SheetColumnCount = 256
 				For r = 1 To ic
 					ParseTermSpec(ind(r), lcol, rcol, xvalue, xtype, cVarsFound, errCol)
 					If lcol > 0 Then
 						If lcol > rcol Then MathHelper.Swap(lcol, rcol)
-						If 0 < lcol And rcol <= ReportSettings.ActiveSkin And lcol <= ReportSettings.ActiveSkin And rcol > 0 Then
+						If 0 < lcol And rcol <= ReportSettings.SheetColumnCount And lcol <= ReportSettings.SheetColumnCount And rcol > 0 Then
 							For cInterval = lcol To rcol
 								V = V + 1
 								If V > iMax Then
@@ -204,7 +204,7 @@ Namespace Reporting
 							Next cInterval
 						End If
 					Else
-						ErrorStr = ValueFormatter.ErrorText(ind(r), False) & StringTable.GetString(1169587)
+						ErrorStr = ValueFormatter.Quote(ind(r), False) & StringTable.GetString(1169587)
 						If LeaveOverlap Then Exit Sub
 						Err.Description = ErrorStr
 						Err.Raise(33000)
@@ -218,7 +218,7 @@ Namespace Reporting
 			ReDim F(V)
 			For Lin = 1 To V
 				F(Lin).Var.VarNo = varNos(Lin)
-				F(Lin).VarName = CellWriter.ComputeLimit(0, 0.0#, 0, F(Lin).Var.VarNo)
+				F(Lin).VarName = CellWriter.GetVariableName(0, 0.0#, 0, F(Lin).Var.VarNo)
 				F(Lin).VarLabel = CellWriter.VariableLabel(F(Lin).Var.VarNo)
 				F(Lin).C_Type = lev(Lin)
 				If Len(xref(Lin)) = 0 Then
@@ -518,7 +518,7 @@ Namespace Reporting
 					If .NumYVars > 0 Then Iv = Iv + 1 : .Mdl.Vars(Iv) = .YVars(1).Clone() : .Mdl.Vars(Iv).Fixed = 1
 					If .NumFVars > 0 Then Iv = Iv + 1 : .Mdl.Vars(Iv) = .FVars(1).Clone() : .Mdl.Vars(Iv).Fixed = 4
 					For Icx = 1 To .NumCXVars
-						CellWriter.AssignNewVariable(.Mdl.Vars(.NumNXVars + Icx))
+						CellWriter.PrepareFactor(.Mdl.Vars(.NumNXVars + Icx))
 					Next Icx
 					ReDim .Mdl.VLab(.NumVars)
 					.Mdl.VLab(0) = StringTable.GetString(387269)
@@ -601,7 +601,7 @@ Namespace Reporting
 				For Icx = 1 To mr.NumCXVars : Iv = Iv + 1 : mr.Mdl.Vars(Iv) = mr.CVars(Icx).Clone() : mr.Mdl.Vars(Iv).Fixed = 2 : Next Icx
 				If mr.NumYVars > 0 Then Iv = Iv + 1 : mr.Mdl.Vars(Iv) = mr.YVars(1).Clone() : mr.Mdl.Vars(Iv).Fixed = 1
 				If mr.NumFVars > 0 Then Iv = Iv + 1 : mr.Mdl.Vars(Iv) = mr.FVars(1).Clone() : mr.Mdl.Vars(Iv).Fixed = 4
-				For Icx = 1 To mr.NumCXVars : CellWriter.AssignNewVariable(mr.Mdl.Vars(mr.NumNXVars + Icx)) : Next Icx
+				For Icx = 1 To mr.NumCXVars : CellWriter.PrepareFactor(mr.Mdl.Vars(mr.NumNXVars + Icx)) : Next Icx
 				ReDim mr.Mdl.VLab(mr.NumVars)
 				mr.Mdl.VLab(0) = StringTable.GetString(387269)
 				ReDim mr.Vt(mr.NumVars)
@@ -671,7 +671,7 @@ Namespace Reporting
 					If .NumYVars > 0 Then Iv = Iv + 1 : .Mdl.Vars(Iv) = .YVars(1).Clone() : .Mdl.Vars(Iv).Fixed = 1
 					If .NumFVars > 0 Then Iv = Iv + 1 : .Mdl.Vars(Iv) = .FVars(1).Clone() : .Mdl.Vars(Iv).Fixed = 4
 					For Icx = 1 To .NumCXVars
-						CellWriter.AssignNewVariable(.Mdl.Vars(.NumNXVars + Icx))
+						CellWriter.PrepareFactor(.Mdl.Vars(.NumNXVars + Icx))
 					Next Icx
 					ReDim .Mdl.VLab(.NumVars)
 					.Mdl.VLab(0) = StringTable.GetString(387269)
@@ -1133,7 +1133,7 @@ Namespace Reporting
 					Tdenom = Math.Abs(Tval)
 					' This is a two-sided p-value: |t| goes in and twice the upper tail comes out.
 					' Values below zero from rounding are clipped to zero.
-					Cp = 2.0# * (1.0# - NormalDistribution.Scale(Tdenom, mr.df))
+					Cp = 2.0# * (1.0# - NormalDistribution.TCdf(Tdenom, mr.df))
 					If Cp < 0.0# Then Cp = 0.0#
 				Else
 					' -1.7E+308 is stored in place of a statistic that could not be computed; it
@@ -1152,7 +1152,7 @@ Namespace Reporting
 			If mr.df > 0.0# Then
 				' This is the critical value for the confidence limits. ConfLevel 0.95 asks for
 				' the 0.025 point, and Abs keeps the result positive.
-				mr.TTValue = Math.Abs(NormalDistribution.Difference((1.0# - mr.ConfLevel) / 2.0#, mr.df))
+				mr.TTValue = Math.Abs(NormalDistribution.TQuantile((1.0# - mr.ConfLevel) / 2.0#, mr.df))
 			Else
 				mr.TTValue = 0.0#
 			End If
@@ -1191,7 +1191,7 @@ Namespace Reporting
 					' t 2 and SE 1.
 					Tval = Math.Sqrt(SSPart / mr.Si) * Math.Sign(mr.Mat.Beta(j))
 					Tdenom = Math.Abs(Tval)
-					Cp = 2.0# * (1.0# - NormalDistribution.Scale(Tdenom, mr.df))
+					Cp = 2.0# * (1.0# - NormalDistribution.TCdf(Tdenom, mr.df))
 					If Cp < 0.0# Then Cp = 0.0#
 					mr.Mat.TvBeta(j) = Tval
 					mr.Mat.TpBeta(j) = Cp
@@ -1296,7 +1296,7 @@ Namespace Reporting
 			If mr.DFe > 0.0# Then mr.RBar = 1.0# - (1.0# - mr.RSquare) * (mr.N - 1.0#) / mr.DFe Else mr.RBar = 0.0#
 			If mr.RBar < 0.0# Then mr.RBar = 0.0#
 			If mr.MSError > 0.0# Then mr.FRatio = mr.MSModel / mr.MSError Else mr.FRatio = 0.0#
-			mr.FFProb = 1.0# - NormalDistribution.ComputeRatio(mr.FRatio, (mr.NAX), (mr.DFe))
+			mr.FFProb = 1.0# - NormalDistribution.FCdf(mr.FRatio, (mr.NAX), (mr.DFe))
 		End Sub
 		''' <summary>
 		''' Writes Numl rows into CM, which must already be at least Numl by Numl. The row at
@@ -1619,7 +1619,7 @@ Namespace Reporting
 					If IsNumeric(inval(1)) Then
 						LowCatNum = CInt(MathHelper.ToNumber(inval(1)))
 					Else
-						LowCatNum = ReportSettings.ActiveSkin
+						LowCatNum = ReportSettings.SheetColumnCount
 						StringSplitter.FindIndex(ReportSettings.LevelNames, LowCatNum, UCase(inval(1)))
 						LowCatNum = LowCatNum + 1
 					End If
@@ -1628,14 +1628,14 @@ Namespace Reporting
 					If IsNumeric(inval(1)) Then
 						LowCatNum = CInt(MathHelper.ToNumber(inval(1)))
 					Else
-						LowCatNum = ReportSettings.ActiveSkin
+						LowCatNum = ReportSettings.SheetColumnCount
 						StringSplitter.FindIndex(ReportSettings.LevelNames, LowCatNum, UCase(inval(1)))
 						LowCatNum = LowCatNum + 1
 					End If
 					If IsNumeric(inval(2)) Then
 						HighCatNum = CInt(MathHelper.ToNumber(inval(2)))
 					Else
-						HighCatNum = ReportSettings.ActiveSkin
+						HighCatNum = ReportSettings.SheetColumnCount
 						StringSplitter.FindIndex(ReportSettings.LevelNames, HighCatNum, UCase(inval(2)))
 						HighCatNum = HighCatNum + 1
 					End If

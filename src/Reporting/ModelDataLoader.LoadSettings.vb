@@ -84,7 +84,7 @@ Namespace Reporting
                 .intRowValues(11) = cells(91).Values(0)
                 .snglRowValues = New String(.NumRowValues) {}
                 For mm = 1 To .NumRowValues
-                    .snglRowValues(mm) = ValueFormatter.FormatLevel(.intRowValues(mm), .CovStructCutoffAbs)
+                    .snglRowValues(mm) = ValueFormatter.GetFormat(.intRowValues(mm), .CovStructCutoffAbs)
                 Next
                 .EstType = cells(13).Values(0)
                 ' Codes 0 to 3 are reversed (0 becomes 3, 3 becomes 0) and 4 stays 4. Any other
@@ -261,7 +261,7 @@ Namespace Reporting
                 ' the response. With 2 covariates and 3 classes, slots 1-2 are covariates, 3-6 are
                 ' factors and 7 is the response.
                 For n = 1 To .MxM.NumCXVars
-                    CellWriter.ResetFactor(.MxM.CVars(n))
+                    CellWriter.PrepareFactor(.MxM.CVars(n))
                     .MxM.CVars(n).Fixed = 2
                     .MxM.CVars(n).Var.InternalType = _InternalType.TextOrNumeric
                     .MxM.Mdl.Vars(n + .MxM.NumNXVars) = CType(.MxM.CVars(n).Clone(), Factors.FactorType)
@@ -328,7 +328,7 @@ Namespace Reporting
                 x = 0
                 For gr = 1 To 1
                     x = x + 1
-                    Call SpecParser.ParseIndexList(0, timeVar, ReportSettings.ActiveSkin, repeatedVar, groupVarIds, False, "")
+                    Call SpecParser.ParseIndexList(0, timeVar, ReportSettings.SheetColumnCount, repeatedVar, groupVarIds, False, "")
                     With .AC(x)
                         patternNo = 1
                         .PatternName = StringTable.GetString(863924)

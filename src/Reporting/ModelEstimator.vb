@@ -289,7 +289,7 @@ Namespace Reporting
             Dim CovType As String
             Dim Running As Integer
             For Running = 1 To PoolBase.NumCorr
-                PoolBase.PCTypeString(Running) = ValueFormatter.FormatLevel(PoolBase.PCType(Running), PoolBase.ForG)
+                PoolBase.PCTypeString(Running) = ValueFormatter.GetFormat(PoolBase.PCType(Running), PoolBase.ForG)
             Next Running
 
             PoolBase.StdStartN = CInt(Parms(13).Opts(0))
@@ -512,7 +512,7 @@ Namespace Reporting
             ' follow them. With 4 predictors and 3 class-type entries, they fill positions 5 to 7.
             ReDim Preserve PoolBase.MxM.Mdl.Vars(PoolBase.MxM.NumVars)
             For i = 1 To PoolBase.MxM.NumCXVars
-                CellWriter.ClearFactor(PoolBase.MxM.CVars(i))
+                CellWriter.PrepareFactor(PoolBase.MxM.CVars(i))
                 ' Fixed = 2 marks class and subject variables. The covariance and group lookups
                 ' below accept only these.
                 PoolBase.MxM.CVars(i).Fixed = 2
@@ -616,7 +616,7 @@ Namespace Reporting
                     With PoolBase.CovSpecs(k)
                         .EType = CovType
                         .SubjectVar = SubjList(1).Var.VarNo
-                        SpecParser.ParseIndexList(0, Parms(Pos2).Opts(0), ReportSettings.ActiveSkin, NumIds, IdList, False, "")
+                        SpecParser.ParseIndexList(0, Parms(Pos2).Opts(0), ReportSettings.SheetColumnCount, NumIds, IdList, False, "")
 
                         If (NumIds >= 1) Then
                             .CovVar.Id = IdList(1)
@@ -680,7 +680,7 @@ Namespace Reporting
                 ' number.
                 If CBool(Parms(Pos1).Opts(0)) Then
                     k = k + 1
-                    SpecParser.ParseIndexList(0, Parms(Pos2).Opts(0), ReportSettings.ActiveSkin, NumIds, IdList, False, "")
+                    SpecParser.ParseIndexList(0, Parms(Pos2).Opts(0), ReportSettings.SheetColumnCount, NumIds, IdList, False, "")
                     With PoolBase.Repeated(k)
                         PatternNo = CInt(Parms(Pos1).Opts(0))
                         Select Case PatternNo
@@ -1083,7 +1083,7 @@ Namespace Reporting
                         ' missing after the values are written.
                         For y = 1 To a
                             Missing = -1.7E+308
-                            CellWriter.AddWeighted(Missing, y, PoolBase.Omega.Var.VarNo)
+                            CellWriter.WriteNumber(Missing, y, PoolBase.Omega.Var.VarNo)
                         Next y
                         For g = 1 To PoolBase.Ni
                             With PoolBase.Components(g)
@@ -1110,7 +1110,7 @@ Namespace Reporting
                                     End If
                                 End If
                             End With
-                            CellWriter.AddWeighted(x, g, PoolBase.Omega.Var.VarNo)
+                            CellWriter.WriteNumber(x, g, PoolBase.Omega.Var.VarNo)
                         Next g
                     End If
 

@@ -30,7 +30,7 @@ Partial Friend NotInheritable Class ModelFitter2
         ReportSettings.RulerCounter = 0
         FitParameters.FPT.rt1 = 52
         Epsilon = 1.192093E-07
-        ReDim TableCells(ReportSettings.ActiveSkin)
+        ReDim TableCells(ReportSettings.SheetColumnCount)
         DisplayCount = 31
         ' With DisplayCount = 31, every array sized from it has indices 0 through 31 (32
         ' elements).
@@ -79,13 +79,13 @@ Partial Friend NotInheritable Class ModelFitter2
             OutputMode = 2
         End If
         ModelIndex = SpecParser.ReadFirstValue(1, ScoreItems(1).ParagraphValues(0))
-        FitParameters.FPT.LabY = CellWriter.ComputeLimit(SignFlag, 0, 0, ModelIndex)
+        FitParameters.FPT.LabY = CellWriter.GetVariableName(SignFlag, 0, 0, ModelIndex)
         ' The dialog stores a zero-based choice. Adding 1 makes it index InputLabels, so a stored
         ' 5 gives YTransNo 6.
         FitParameters.FPT.YTransNo = ScoreItems(2).ParagraphValues(0) + 1
         FitParameters.FPT.LabTranY = ValueFormatter.ResolveLabel(0, InputLabels(FitParameters.FPT.YTransNo), StringTable.GetString(3922), FitParameters.FPT.LabY)
         ParamRowCount = SpecParser.ReadFirstValue(1, ScoreItems(3).ParagraphValues(0))
-        FitParameters.FPT.LabX = CellWriter.ComputeLimit(SignFlag, 0, 0, ParamRowCount)
+        FitParameters.FPT.LabX = CellWriter.GetVariableName(SignFlag, 0, 0, ParamRowCount)
         FitParameters.FPT.XTransNo = 6
         FitParameters.FPT.LabTranX = FitParameters.FPT.LabX
         ' Term k reads three consecutive items: 3k+4, 3k+5 and 3k+6. For k = 1 that is items 7, 8
@@ -240,7 +240,7 @@ Partial Friend NotInheritable Class ModelFitter2
             FitParameters.FPT.Labels.M = StringTable.GetString(567918) + FitParameters.FPT.Model
             FitParameters.FPT.Labels.XVarDataType = CellWriter.GetDataKind(ParamRowCount)
             FitParameters.FPT.Labels.YVarDataType = CellWriter.GetDataKind(ModelIndex)
-            Call GroupUpdater.WriteSubfunctionPlot(FitParameters, HessianDiag, ScratchVector, ScoreItems(stepPlotItem).ParagraphValues(0), OwnerPanel)
+            Call GroupUpdater.DoPlot(FitParameters, HessianDiag, ScratchVector, ScoreItems(stepPlotItem).ParagraphValues(0), OwnerPanel)
         End If
         Call ProgressReporter.DoEvents()
         If PrintColumn <> 0 Then 'Residual Scatterplot Subfunctions
@@ -264,7 +264,7 @@ Partial Friend NotInheritable Class ModelFitter2
             ' 0.
             FitParameters.FPT.Labels.XVarDataType = CType(If(FitParameters.FPT.XTransNo = 6, CInt(CellWriter.GetDataKind(ParamRowCount)), 0), DataTypes.DataKind)
             FitParameters.FPT.Labels.YVarDataType = CType(If(FitParameters.FPT.YTransNo = 6, CInt(CellWriter.GetDataKind(ModelIndex)), 0), DataTypes.DataKind)
-            Call GroupUpdater.WriteSubfunctionPlot(FitParameters, HessianDiag, XData, ScoreItems(residualPlotItem).ParagraphValues(0), OwnerPanel)
+            Call GroupUpdater.DoPlot(FitParameters, HessianDiag, XData, ScoreItems(residualPlotItem).ParagraphValues(0), OwnerPanel)
         End If 'Residual Scatterplot Subfunction
         Call ProgressReporter.DoEvents()
         If PageIndex <> 0 Then 'Plot Estimates Subfunctions
@@ -441,7 +441,7 @@ Partial Friend NotInheritable Class ModelFitter2
         If FitParameters.FPT.NumPlots > 0 Then
             'Write the graphs to the textcontrol
             ReportWriter.FirstSectionTitle = 1
-            Call ReportPrinter.ResolveSettings(FitParameters.FPT.NumPlots, Messages(17), 17, 18, 8, FitParameters.WmfName, SectionCount, Messages, RulerTypes, Sections, ReportWriter) 'Plots
+            Call ReportPrinter.WritePictureSection(FitParameters.FPT.NumPlots, Messages(17), 17, 18, 8, FitParameters.WmfName, SectionCount, Messages, RulerTypes, Sections, ReportWriter) 'Plots
         End If
         Call ProgressReporter.DoEvents()
         Call ReportPrinter.ReserveSectionSlots(ColumnCountA, SectionCount, Sections, Messages) 'Close_Macro()

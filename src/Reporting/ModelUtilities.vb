@@ -138,17 +138,17 @@ Module ModelUtilities
                 i = StringSplitter.SplitTerms(sXVars, tList)
             End If
             Ok = 0
-            ' A zero ActiveSkin would reject every column in the range check below, so 256 is used
+            ' A zero SheetColumnCount would reject every column in the range check below, so 256 is used
             ' as the limit in that case.
-            If ReportSettings.ActiveSkin = 0 Then ReportSettings.ActiveSkin = 256
+            If ReportSettings.SheetColumnCount = 0 Then ReportSettings.SheetColumnCount = 256
             For xx = 1 To i
                 ModelBuilder2.ParseTermSpec(tList(xx), FirstCol, LastCol, RefStr, TermType, InCol, MaxCol)
                 If FirstCol > 0 Then
                     ' Reversed ranges are swapped, so 7..3 expands to the same columns as 3..7.
                     If FirstCol > LastCol Then MathHelper.Swap(FirstCol, LastCol)
-                    ' Columns outside 1..ActiveSkin are dropped without error. Because of the
+                    ' Columns outside 1..SheetColumnCount are dropped without error. Because of the
                     ' default set above, the upper bound is never 0.
-                    If 0 < FirstCol And LastCol <= ReportSettings.ActiveSkin And FirstCol <= ReportSettings.ActiveSkin And LastCol > 0 Then
+                    If 0 < FirstCol And LastCol <= ReportSettings.SheetColumnCount And FirstCol <= ReportSettings.SheetColumnCount And LastCol > 0 Then
                         For Col = FirstCol To LastCol
                             Ok = Ok + 1
                             ' The arrays grow in blocks of 100. For example, the 101st column
@@ -194,7 +194,7 @@ Module ModelUtilities
         ReDim XS(Ok)
         For xx = 1 To Ok
             XS(xx).Var.VarNo = C(xx)
-            XS(xx).VarName = CellWriter.ComputeLimit(0, 0, 0, XS(xx).Var.VarNo)
+            XS(xx).VarName = CellWriter.GetVariableName(0, 0, 0, XS(xx).Var.VarNo)
             XS(xx).VarLabel = CellWriter.GetVarLabel(XS(xx).Var.VarNo)
             XS(xx).C_Type = TypeList(xx)
             ' Entries without a reference are Nothing here, whose length is 0, so they get RefFlag
@@ -352,9 +352,9 @@ Module ModelUtilities
         Else
             Mdl.TPos = 0
         End If
-        Call CellWriter.GetForceType(Mdl.Vars(Mdl.YPos))
+        Call CellWriter.PrepareFactor(Mdl.Vars(Mdl.YPos))
         For j = 1 To Mdl.NumCXVars
-            Call CellWriter.GetForceType(Mdl.Vars(j + Mdl.NumNXVars))
+            Call CellWriter.PrepareFactor(Mdl.Vars(j + Mdl.NumNXVars))
         Next j
         ReDim Mdl.VLab(Mdl.NumVars)
         Mdl.VLab(0) = StringTable.GetString(387269)

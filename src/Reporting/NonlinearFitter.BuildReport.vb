@@ -19,8 +19,8 @@ Namespace Reporting
             SentinelValue = Math.Abs(-1.7E+308)
             ' 1.192093E-07 is the single-precision machine epsilon, 2^-23.
             Tolerance = 1.192093E-07
-            ReDim ValueArray(ReportSettings.ActiveSkin)
-            ReDim VariableValues(ReportSettings.ActiveSkin)
+            ReDim ValueArray(ReportSettings.SheetColumnCount)
+            ReDim VariableValues(ReportSettings.SheetColumnCount)
             ' Up to 30 parameters. The arrays are sized 0 to 30 and used from index 1.
             SpareCounter28 = 30
             ReDim RawTokens(SpareCounter28)
@@ -74,7 +74,7 @@ Namespace Reporting
             End If
             ScaleInit = MathHelper.ReadDouble(PlotSpecs(68).ParagraphValues(0))
             TargetVarNo = SpecParser.ReadFirstValue(1, PlotSpecs(1).ParagraphValues(0))
-            SpareText09 = CellWriter.ComputeLimit(VariableLabelCount, 0, 0, TargetVarNo)
+            SpareText09 = CellWriter.GetVariableName(VariableLabelCount, 0, 0, TargetVarNo)
             Dim lateArgs As Object() = New Object() {PlotSpecs(2).ParagraphValues(0)}
             ' The late-bound call may write its argument back. When it does, the new value is
             ' copied into the spec.
@@ -285,7 +285,7 @@ Namespace Reporting
             ' The plot settings section is added only when plot rows were produced.
             If PlotRowIndex > 0 Then
                 ReportSection.FirstSectionTitle = 1
-                ReportPrinter.ResolveSettings(PlotRowIndex, ReportPhrases(17), 17, 18, 8, ColumnNames, ReportRowCount, ReportPhrases, RulerList, SectionList, ReportSection)
+                ReportPrinter.WritePictureSection(PlotRowIndex, ReportPhrases(17), 17, 18, 8, ColumnNames, ReportRowCount, ReportPhrases, RulerList, SectionList, ReportSection)
             End If
             ReportPrinter.ReserveSectionSlots(SpareCounter15, ReportRowCount, SectionList, ReportPhrases)
             OutputPanel.WriteProcSettingsReport(1, ReportSection)

@@ -17,10 +17,6 @@ Module NormalDistribution
         Return Dist.Normal.CDF(0, 1, z)
     End Function
 
-    Function NormalCdfApprox(ByVal z As Double) As Double
-        Return NormalCdf(z)
-    End Function
-
     Function ComputeNormalQuantile(ByVal p As Double) As Double
         Return Dist.Normal.InvCDF(0, 1, p)
     End Function
@@ -46,32 +42,12 @@ Module NormalDistribution
         Return Math.Log(-Math.Log(1 - p))
     End Function
 
-    Function NormalProbability(ByVal z As Double) As Double
-        Return ExtremeValueCdf(z)
-    End Function
-
-    Function PNormMacro(ByVal z As Double) As Double
-        Return ExtremeValueCdf(z)
-    End Function
-
-    Function RobustInv(ByVal p As Double) As Double
-        Return ExtremeValueQuantile(p)
-    End Function
-
     Function ComputeExtremeValueQuantile(ByVal p As Double) As Double
         Return ExtremeValueQuantile(p)
     End Function
 
     Function LogisticProbability(ByVal z As Double) As Double
         Return LogisticCdf(z)
-    End Function
-
-    Function PRayleighMacro(ByVal z As Double) As Double
-        Return LogisticCdf(z)
-    End Function
-
-    Function SevInv(ByVal p As Double) As Double
-        Return LogisticQuantile(p)
     End Function
 
     Function ComputeLogisticQuantile(ByVal p As Double) As Double
@@ -88,7 +64,7 @@ Module NormalDistribution
 #Region "Chi-square, gamma and beta"
 
     ''' <summary>Chi-square distribution function at x with df degrees of freedom.</summary>
-    Function ComputeLogRatio(ByVal x As Double, ByVal df As Double) As Double
+    Function ChiSquareCdf(ByVal x As Double, ByVal df As Double) As Double
         If x <= 0 Then Return 0
         Return Dist.ChiSquared.CDF(df, x)
     End Function
@@ -157,38 +133,34 @@ Module NormalDistribution
     ''' F distribution function at f with df1 and df2 degrees of freedom; 1 without degrees of
     ''' freedom (the ratio of a variance to none, which the two-sample tests give as 99999^2).
     ''' </summary>
-    Function ComputeRatio(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
+    Function FCdf(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
         If f <= 0 Then Return 0
         If df1 <= 0 OrElse df2 <= 0 Then Return 1
         Return Dist.FisherSnedecor.CDF(df1, df2, f)
     End Function
 
     Function FProbability(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
-        Return ComputeRatio(f, df1, df2)
+        Return FCdf(f, df1, df2)
     End Function
 
     Function FDist(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
-        Return ComputeRatio(f, df1, df2)
+        Return FCdf(f, df1, df2)
     End Function
 
     Function FTstProb(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
-        Return ComputeRatio(f, df1, df2)
+        Return FCdf(f, df1, df2)
     End Function
 
     Function cdfF(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
-        Return ComputeRatio(f, df1, df2)
-    End Function
-
-    Function NFCDF(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
-        Return ComputeRatio(f, df1, df2)
+        Return FCdf(f, df1, df2)
     End Function
 
     Function FDistribution(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
-        Return ComputeRatio(f, df1, df2)
+        Return FCdf(f, df1, df2)
     End Function
 
     Function FProb(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
-        Return ComputeRatio(f, df1, df2)
+        Return FCdf(f, df1, df2)
     End Function
 
     ''' <summary>F quantile at the lower-tail probability p.</summary>
@@ -232,10 +204,6 @@ Module NormalDistribution
         Return FInverse(p, df1, df2)
     End Function
 
-    Function FTestPower(ByVal p As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
-        Return FInverse(p, df1, df2)
-    End Function
-
     Function FPercentPoint(ByVal p As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
         Return FInverse(p, df1, df2)
     End Function
@@ -246,7 +214,7 @@ Module NormalDistribution
     ''' </summary>
     Function NoncentralFProb(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double, ByVal lambda As Double) As Double
         If f <= 0 Then Return 0
-        If lambda <= 0 Then Return ComputeRatio(f, df1, df2)
+        If lambda <= 0 Then Return FCdf(f, df1, df2)
         Dim x As Double = df1 * f / (df1 * f + df2)
         Dim half As Double = lambda / 2
         ' Start at the largest Poisson weight and sum outward both ways.
@@ -313,58 +281,54 @@ Module NormalDistribution
 #Region "Student's t"
 
     ''' <summary>t distribution function at t with df degrees of freedom.</summary>
-    Function Scale(ByVal t As Double, ByVal df As Double) As Double
+    Function TCdf(ByVal t As Double, ByVal df As Double) As Double
         Return Dist.StudentT.CDF(0, 1, df, t)
     End Function
 
     Function cdfT(ByVal t As Double, ByVal df As Double) As Double
-        Return Scale(t, df)
+        Return TCdf(t, df)
     End Function
 
     Function Tdist(ByVal t As Double, ByVal df As Double) As Double
-        Return Scale(t, df)
+        Return TCdf(t, df)
     End Function
 
     Function TDistributionCdf(ByVal t As Double, ByVal df As Double) As Double
-        Return Scale(t, df)
+        Return TCdf(t, df)
     End Function
 
     Function Tprob(ByVal t As Double, ByVal df As Double) As Double
-        Return Scale(t, df)
+        Return TCdf(t, df)
     End Function
 
     Function StudTProb(ByVal t As Double, ByVal df As Double) As Double
-        Return Scale(t, df)
+        Return TCdf(t, df)
     End Function
 
     ''' <summary>t quantile at the lower-tail probability p; missing (-1.7E+308) without degrees of freedom.</summary>
-    Function Difference(ByVal p As Double, ByVal df As Double) As Double
+    Function TQuantile(ByVal p As Double, ByVal df As Double) As Double
         If df <= 0 Then Return -1.7E+308
         Return Dist.StudentT.InvCDF(0, 1, df, p)
     End Function
 
     Function InvTDist(ByVal p As Double, ByVal df As Double) As Double
-        Return Difference(p, df)
+        Return TQuantile(p, df)
     End Function
 
     Function invcdfT(ByVal p As Double, ByVal df As Double) As Double
-        Return Difference(p, df)
+        Return TQuantile(p, df)
     End Function
 
     Function TCrit(ByVal p As Double, ByVal df As Double) As Double
-        Return Difference(p, df)
+        Return TQuantile(p, df)
     End Function
 
     Function StudentTCrit(ByVal p As Double, ByVal df As Double) As Double
-        Return Difference(p, df)
+        Return TQuantile(p, df)
     End Function
 
     Function InverseT(ByVal p As Double, ByVal df As Double) As Double
-        Return Difference(p, df)
-    End Function
-
-    Function TQuantile(ByVal p As Double, ByVal df As Double) As Double
-        Return Difference(p, df)
+        Return TQuantile(p, df)
     End Function
 
     ''' <summary>
@@ -424,13 +388,13 @@ Module NormalDistribution
         Dim critical As Double
         Select Case tail
             Case 1
-                critical = Difference(alpha, df)
+                critical = TQuantile(alpha, df)
                 Return NoncentralTCdf(critical, df, t)
             Case 2
-                critical = Difference(1 - alpha, df)
+                critical = TQuantile(1 - alpha, df)
                 Return 1 - NoncentralTCdf(critical, df, t)
             Case Else
-                critical = Difference(1 - alpha / 2, df)
+                critical = TQuantile(1 - alpha / 2, df)
                 Return 1 - NoncentralTCdf(critical, df, t) + NoncentralTCdf(-critical, df, t)
         End Select
     End Function
@@ -439,23 +403,7 @@ Module NormalDistribution
         Return TTestPower(tail, t, df, alpha)
     End Function
 
-    Function RoundOff(ByVal tail As Integer, ByVal t As Double, ByVal df As Double, ByVal alpha As Double) As Double
-        Return TTestPower(tail, t, df, alpha)
-    End Function
-
-    Function BetaTests(ByVal tail As Integer, ByVal t As Double, ByVal df As Double, ByVal alpha As Double) As Double
-        Return TTestPower(tail, t, df, alpha)
-    End Function
-
-    Function bnd(ByVal tail As Integer, ByVal t As Double, ByVal df As Double, ByVal alpha As Double) As Double
-        Return TTestPower(tail, t, df, alpha)
-    End Function
-
     Function TPower(ByVal tail As Integer, ByVal t As Double, ByVal df As Double, ByVal alpha As Double) As Double
-        Return TTestPower(tail, t, df, alpha)
-    End Function
-
-    Function PpfT(ByVal tail As Integer, ByVal t As Double, ByVal df As Double, ByVal alpha As Double) As Double
         Return TTestPower(tail, t, df, alpha)
     End Function
 
@@ -535,7 +483,7 @@ Module NormalDistribution
     End Function
 
     ''' <summary>Upper-tail probability of the studentized range, P(Q &gt; q).</summary>
-    Function AdjustThreshold(ByVal q As Double, ByVal k As Double, ByVal df As Double) As Double
+    Function RangeUpperTailProbability(ByVal q As Double, ByVal k As Double, ByVal df As Double) As Double
         Return 1 - RangeProbability(q, k, df)
     End Function
 
@@ -672,16 +620,8 @@ Module NormalDistribution
         Return GetD2(n, table)
     End Function
 
-    Function D3Factor(ByVal n As Double, ByVal c4 As Double) As Double
-        Return GetF1(n, c4)
-    End Function
-
     Function RangeFactor(ByVal n As Double, ByVal table() As Double) As Double
         Return GetD2(n, table)
-    End Function
-
-    Function RangeFactor(ByVal n As Double, ByVal c4 As Double) As Double
-        Return GetF1(n, c4)
     End Function
 
     Function RangeSpreadFactor(ByVal n As Double, ByVal table() As Double) As Double
@@ -692,27 +632,7 @@ Module NormalDistribution
         Return GetD2(n, table)
     End Function
 
-    Function WeightFactor(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
-    Function ScaleFactor(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
     Function D3(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
-    Function D4Factor(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
-    Function DefineD4(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
-    Function PsiKPrime2(ByVal n As Double, ByVal table() As Double) As Double
         Return GetD2(n, table)
     End Function
 
@@ -724,40 +644,8 @@ Module NormalDistribution
         Return GetD2(n, table)
     End Function
 
-    Function GetSampleFactor(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
-    Function UnbiasFactor(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
     Function ComputeRangeFactor(ByVal n As Double, ByVal table() As Double) As Double
         Return GetD2(n, table)
-    End Function
-
-    Function ComputeRangeSpread(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
-    Function MaxTrimDistance(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
-    Function MinTrimDistance(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
-    Function SigmaFactor(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
-    Function SigmaFactor(ByVal n As Double) As Double
-        Return GetC4(n)
-    End Function
-
-    Function SigmaFactor(ByVal n As Double, ByVal c4 As Double) As Double
-        Return GetF1(n, c4)
     End Function
 
     Function RangeDeviation(ByVal n As Double, ByVal table() As Double) As Double
@@ -768,35 +656,7 @@ Module NormalDistribution
         Return GetD2(n, table)
     End Function
 
-    Function GetD3d4(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
     Function LookupFactor(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
-    Function LookupSpread(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
-    Function LowerFactorFor(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
-    Function UpperLimitFor(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
-    Function SeriesValue(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
-    Function PolynomialValue(ByVal n As Double, ByVal table() As Double) As Double
-        Return GetD2(n, table)
-    End Function
-
-    Function UseD3Ratio(ByVal n As Double, ByVal table() As Double) As Double
         Return GetD2(n, table)
     End Function
 
@@ -828,15 +688,7 @@ Module NormalDistribution
         Return GetC4(n)
     End Function
 
-    Function AdjustCount(ByVal n As Double) As Double
-        Return GetC4(n)
-    End Function
-
     Function GetC4Factor(ByVal n As Double) As Double
-        Return GetC4(n)
-    End Function
-
-    Function RangeD2(ByVal n As Double) As Double
         Return GetC4(n)
     End Function
 
@@ -848,19 +700,7 @@ Module NormalDistribution
         Return GetC4(n)
     End Function
 
-    Function ShearValue(ByVal n As Double) As Double
-        Return GetC4(n)
-    End Function
-
     Function DefineC4(ByVal n As Double) As Double
-        Return GetC4(n)
-    End Function
-
-    Function D3Scale(ByVal n As Double) As Double
-        Return GetC4(n)
-    End Function
-
-    Function ChangeToDouble(ByVal n As Double) As Double
         Return GetC4(n)
     End Function
 
@@ -876,27 +716,7 @@ Module NormalDistribution
         Return GetC4(n)
     End Function
 
-    Function GetFmM(ByVal n As Double) As Double
-        Return GetC4(n)
-    End Function
-
     Function UnbiasingConstant(ByVal n As Double) As Double
-        Return GetC4(n)
-    End Function
-
-    Function F1Center(ByVal n As Double) As Double
-        Return GetC4(n)
-    End Function
-
-    Function CountFactor(ByVal n As Double) As Double
-        Return GetC4(n)
-    End Function
-
-    Function AdjustedCountFor(ByVal n As Double) As Double
-        Return GetC4(n)
-    End Function
-
-    Function ComputeRatio(ByVal n As Double) As Double
         Return GetC4(n)
     End Function
 
@@ -916,15 +736,7 @@ Module NormalDistribution
         Return GetF1(n, c4)
     End Function
 
-    Function GetD2Freedom(ByVal n As Double, ByVal c4 As Double) As Double
-        Return GetF1(n, c4)
-    End Function
-
     Function GetC4Spread(ByVal n As Double, ByVal c4 As Double) As Double
-        Return GetF1(n, c4)
-    End Function
-
-    Function RangeSigmaFactor(ByVal n As Double, ByVal c4 As Double) As Double
         Return GetF1(n, c4)
     End Function
 
@@ -936,39 +748,11 @@ Module NormalDistribution
         Return GetF1(n, c4)
     End Function
 
-    Function D2Range(ByVal n As Double, ByVal c4 As Double) As Double
-        Return GetF1(n, c4)
-    End Function
-
-    Function GetSigmaFactor(ByVal n As Double, ByVal c4 As Double) As Double
-        Return GetF1(n, c4)
-    End Function
-
     Function StdevErrorFactor(ByVal n As Double, ByVal c4 As Double) As Double
         Return GetF1(n, c4)
     End Function
 
     Function SigmaDeviation(ByVal n As Double, ByVal c4 As Double) As Double
-        Return GetF1(n, c4)
-    End Function
-
-    Function GetD2d3(ByVal n As Double, ByVal c4 As Double) As Double
-        Return GetF1(n, c4)
-    End Function
-
-    Function AdjustedConstant(ByVal n As Double, ByVal c4 As Double) As Double
-        Return GetF1(n, c4)
-    End Function
-
-    Function Ftn1(ByVal n As Double, ByVal c4 As Double) As Double
-        Return GetF1(n, c4)
-    End Function
-
-    Function AdjustedSigmaFor(ByVal n As Double, ByVal c4 As Double) As Double
-        Return GetF1(n, c4)
-    End Function
-
-    Function ScaledCountFactor(ByVal n As Double, ByVal c4 As Double) As Double
         Return GetF1(n, c4)
     End Function
 

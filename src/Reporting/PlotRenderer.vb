@@ -47,21 +47,21 @@ Module PlotRenderer
         ' The editor opens only when editing is asked for and the run is not in batch mode.
         ' Otherwise the data goes straight to CmdInitInitialize.
         If FreqSp.EditInteractive <> 0 And Not ReportSettings.IsBatchMode Then
-            AppContext.ActiveDocument.ofrm().InitMode = 1
-            objHistogram = AppContext.ActiveDocument.ofrm()
+            AppContext.ActiveDocument.HistogramFrm.InitMode = 1
+            objHistogram = AppContext.ActiveDocument.HistogramFrm
             objHistogram.ScatterBase.SPL = CType(FreqSp.Clone(), ScatterPlots.SpInParmsType)
             objHistogram.ScatterBase.SPL.GraphicsInitType = 2
             objHistogram.ScatterBase.InString = InString
             objHistogram.ScatterBase.XYData = DirectCast(XYData.Clone(), ScatterPlots.PlotArrayType())
 
-            Dim DR As System.Windows.Forms.DialogResult = AppContext.ActiveDocument.ofrm().ShowDialog()
+            Dim DR As System.Windows.Forms.DialogResult = AppContext.ActiveDocument.HistogramFrm.ShowDialog()
 
             ' InString is taken back from the form only when the dialog was not cancelled. On
             ' cancel the caller's InString passes on unchanged.
-            If Not (AppContext.ActiveDocument.ofrm().Cancel) Then
+            If Not (AppContext.ActiveDocument.HistogramFrm.Cancel) Then
                 InString = objHistogram.ScatterBase.InString
             End If
-            AppContext.ActiveDocument.ofrm().Dispose()
+            AppContext.ActiveDocument.HistogramFrm.Dispose()
         End If
 
         ' This runs on both paths, using the edited InString when the editor was used.
@@ -104,7 +104,7 @@ Module PlotRenderer
         SSPL.NumGroups = 1
         ReDim SSPL.GroupName(1)
         SSPL.GroupName(1) = StringTable.GetString(570807)
-        SSPL.EditInteractive = EditSettings.EditInteractive(0)
+        SSPL.EditInteractive = EditSettings.Values(0)
         SSPL.ShowRadiusPct = SPL.ShowRadiusPct
         SSPL.ShowNoInt = SPL.ShowNoInt
         SSPL.ShowAlpha = SPL.ShowAlpha
@@ -139,7 +139,7 @@ Module PlotRenderer
         Next CurRow
         ProgressReporter.DoEvents()
 
-        ProbPlotBuilder.CmdProbPlotInit(SSPL, XYData, NumMetaFiles, MetaFileNames, SPL.EditInteractive(0), SPL.ProbPlotType, vp)
+        ProbPlotBuilder.CmdProbPlotInit(SSPL, XYData, NumMetaFiles, MetaFileNames, SPL.Values(0), SPL.ProbPlotType, vp)
     End Sub
     Public Function GetScatterTitle(ByRef RotateFlag As Integer, ByRef ClusterOb() As ReportTypes.CellRecord,
                     ByRef SPL As ReportTypes.ScatPlotInType, ByRef ScatPlot As ScatterPlots.ScatterPlotType, ByRef ClusObCenterDim As Integer, ByRef ClusterCenters(,) As Double, ByRef NumPoints() As Integer, ByRef VarLabels() As String, ByRef AddString As String, ByRef ExtraText As String, ByRef XF As Double, ByRef YF As Double, ByRef vp As Object) As String
@@ -340,7 +340,7 @@ Module PlotRenderer
             Do While ii > 15
                 ii = ii - 15
             Loop
-            AxisDrawer.SetGroupStyle(ScatterArray(1))
+            AxisDrawer.AssignGroupSymbol(ScatterArray(1))
         Next GroupNum
         AxisDrawer.SetSymbols(ScatterArray(1), sSymbols)
         ' X is clamped so the axis ends at height zero, where the leaves sit.
@@ -352,7 +352,7 @@ Module PlotRenderer
         ScatterArray(1).PD.YMax = YMaxVal
         ProgressReporter.DoEvents()
         AxisDrawer.OpenPlot(DeviceNum, ScatterArray(1), sSymbols, ScaleFont, SymbolCount, FontName)
-        AxisDrawer.SetSubs(ScatterArray(1), ss)
+        AxisDrawer.SetMargins(ScatterArray(1), ss)
         AxisDrawer.DrawAxes(DeviceNum, ScatterArray(1))
         AxisDrawer.DrawAxisLabels(DeviceNum, ScatterArray(1))
         AxisDrawer.DrawLegend(ScatterArray(1), sSymbols, SymbolCount)

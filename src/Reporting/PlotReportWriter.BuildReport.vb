@@ -115,11 +115,11 @@ If SessionConfig.Rows = 1 Then
 Else
   SessionConfig.Rows = 2 'greater than 1
 End If
-SessionConfig.Path = ValueFormatter.FormatControlLabel( _
+SessionConfig.Path = ValueFormatter.GetFormat( _
      _axisSettings(84).Values(0), SessionConfig.Rows) 'colPlotControl1
-SessionConfig.Format = ValueFormatter.FormatControlLabel( _
+SessionConfig.Format = ValueFormatter.GetFormat( _
      _axisSettings(85).Values(0), SessionConfig.Rows) 'colPlotControl2
-SessionConfig.Pattern = ValueFormatter.FormatControlLabel( _
+SessionConfig.Pattern = ValueFormatter.GetFormat( _
      _axisSettings(86).Values(0), SessionConfig.Rows) 'colPlotControl3
 SessionConfig.Labels(1) = SessionConfig.Pattern 'switch direction
 SessionConfig.Labels(2) = SessionConfig.Pattern 'switch direction
@@ -217,11 +217,11 @@ End If
                         
 'make title ruler
 _headerFormat.TitleRuler = _rulerSpecs(1)
-' The tab stops must be applied to the header before ResolveSettings lays out the sections.
+' The tab stops must be applied to the header before WritePictureSection lays out the sections.
 Call ReportPrinter.ApplyTabStops(_rulerSpecs(1), _headerFormat)
 _headerFormat.FirstSectionTitle = 1
 _headerFormat.PictureSizeFlag = 1
-Call ReportPrinter.ResolveSettings(_metaFileIndex, _
+Call ReportPrinter.WritePictureSection(_metaFileIndex, _
   _sectionNames(2), 2, 2, 1, _metaFileNames, _
   _layoutFlag, _sectionNames, _
   _rulerSpecs, _sectionLists, _headerFormat)

@@ -328,7 +328,7 @@ Module PlotWriter2
     End Sub
 
     ''' <summary>CheckValue, telling whether the value is out of range instead.</summary>
-    Sub ProcessCellData(ByVal value As Double, ByVal scale As Integer, ByVal minValue As Double, ByVal maxValue As Double, ByRef result As Double, ByRef outOfRange As Boolean)
+    Sub CheckValueOutOfRange(ByVal value As Double, ByVal scale As Integer, ByVal minValue As Double, ByVal maxValue As Double, ByRef result As Double, ByRef outOfRange As Boolean)
         Dim valid As Boolean
         CheckValue(value, scale, minValue, maxValue, result, valid)
         outOfRange = Not valid
@@ -379,10 +379,6 @@ Module PlotWriter2
         If _substituted.Count = 0 Then Exit Sub
         Dim pair As KeyValuePair(Of String, String) = _substituted.Dequeue()
         If label.Text = pair.Value Then label.Text = pair.Key
-    End Sub
-
-    Sub FinalizeLayout(ByRef label As ScatterPlots.TextLineStructure)
-        RestoreLabel(label)
     End Sub
 
     Sub RestoreLabelText(ByRef label As ScatterPlots.TextLineStructure)
@@ -529,14 +525,6 @@ Module PlotWriter2
         Return values
     End Function
 
-    Sub FormatYAxis(ByRef axis As ScatterPlots.AxisParmsType)
-        ComputeAxisFormat(axis)
-    End Sub
-
-    Sub FinalizeAxis(ByRef axis As ScatterPlots.AxisParmsType)
-        ComputeAxisFormat(axis)
-    End Sub
-
     Sub FormatAxis(ByRef axis As ScatterPlots.AxisParmsType)
         ComputeAxisFormat(axis)
     End Sub
@@ -551,7 +539,7 @@ Module PlotWriter2
     ''' GradientType Center, from the centre (CenterX, CenterY percent of Bounds when CenterFlag is
     ''' set) out to an ellipse (drawMode 0) or the rectangle (1).
     ''' </summary>
-    Sub SetBgFillBrush(ByVal alpha As Integer, ByVal drawMode As Integer, ByVal fill As ScatterPlots.FillStructure, ByRef brush As Brush)
+    Sub SetFillBrush(ByVal alpha As Integer, ByVal drawMode As Integer, ByVal fill As ScatterPlots.FillStructure, ByRef brush As Brush)
         Dim color1 As Color = Color.FromArgb(alpha, Color.FromArgb(fill.Color))
         Dim color2 As Color = Color.FromArgb(alpha, Color.FromArgb(fill.Color2))
         Dim bounds As RectangleF = fill.Bounds
@@ -576,10 +564,6 @@ Module PlotWriter2
             Case Else
                 brush = New SolidBrush(color1)
         End Select
-    End Sub
-
-    Sub SetFillBrush(ByVal alpha As Integer, ByVal drawMode As Integer, ByVal fill As ScatterPlots.FillStructure, ByRef brush As Brush)
-        SetBgFillBrush(alpha, drawMode, fill, brush)
     End Sub
 
     ''' <summary>The dash pattern of a line: 0 solid, 1 dash, 2 dot, 3 dash dot, 4 dash dot dot.</summary>

@@ -15,8 +15,8 @@ Partial Friend NotInheritable Class RegressionEngine
 		Dim firstColumn, secondColumn As Integer
 		FitArrayHelper.Initialize(2, ScatterPlots)
 		Sigma2 = 1.192093E-07
-		RawCells = New Object(ReportSettings.ActiveSkin) {}
-		ValueTypes = New DataTypes.ValueType(ReportSettings.ActiveSkin) {}
+		RawCells = New Object(ReportSettings.SheetColumnCount) {}
+		ValueTypes = New DataTypes.ValueType(ReportSettings.SheetColumnCount) {}
 		Labels(1) = StringTable.GetString(924253)
 		Labels(2) = StringTable.GetString(924268)
 		Labels(3) = StringTable.GetString(924275)
@@ -42,12 +42,12 @@ Partial Friend NotInheritable Class RegressionEngine
 		'Xtras
 		MaxIter = SpecParser.ReadFirstValue(1, GridRuleSet(1).Values(0))
 		Stride = GridRuleSet(52).Values(0)
-		PlotParms.LabY = CellWriter.ComputeLimit(Stride, 0, 0, MaxIter)
+		PlotParms.LabY = CellWriter.GetVariableName(Stride, 0, 0, MaxIter)
 		PlotParms.YTransNo = GridRuleSet(2).Values(0) + 1
 		PlotParms.LabTranY = ValueFormatter.ResolveLabel(0, Labels(PlotParms.YTransNo), StringTable.GetString(3922), PlotParms.LabY)
 
 		ObsCount = 0
-		' This replaces the ValueTypes array allocated earlier from ActiveSkin.
+		' This replaces the ValueTypes array allocated earlier from SheetColumnCount.
 		ReDim ValueTypes(5)
 		For LoopIndex = 1 To 5
 			' Each setting row number is a two-character field of the string. Entry 1 reads
@@ -60,7 +60,7 @@ Partial Friend NotInheritable Class RegressionEngine
 				ObsIndices(ObsCount) = ActiveFlags(LoopIndex)
 				ValueTypes(ObsCount).VarNo = ActiveFlags(LoopIndex)
 				PlotParms.Xtransnos(LoopIndex) = GridRuleSet(Val(Mid(StringTable.GetString(924348), LoopIndex * 2 - 1, 2))).Values(0) + 1
-				PlotParms.LabXs(LoopIndex) = CellWriter.ComputeLimit(Stride, 0, 0, ActiveFlags(LoopIndex))
+				PlotParms.LabXs(LoopIndex) = CellWriter.GetVariableName(Stride, 0, 0, ActiveFlags(LoopIndex))
 				PlotParms.LabTranXs(LoopIndex) = ValueFormatter.ResolveLabel(0, Labels(PlotParms.Xtransnos(LoopIndex)), StringTable.GetString(3922), PlotParms.LabXs(LoopIndex))
 			End If
 		Next LoopIndex
@@ -357,7 +357,7 @@ Partial Friend NotInheritable Class RegressionEngine
 		ProgressReporter.DoEvents()
 		If PlotParms.NumPlots > 0 Then
 			Report.FirstSectionTitle = 1
-			ReportPrinter.ResolveSettings(PlotParms.NumPlots, Messages(17), 17, 18, 8, Headers, SectionCount, Messages, Rulers, Sections, Report)
+			ReportPrinter.WritePictureSection(PlotParms.NumPlots, Messages(17), 17, 18, 8, Headers, SectionCount, Messages, Rulers, Sections, Report)
 		End If
 
 		ProgressReporter.DoEvents()

@@ -13,7 +13,7 @@ Partial Friend NotInheritable Class RegressionEngine
         Values(5) = Responses(ObsIndex)
         'Compute Each Expression
         ComputeRatio()
-        Kappa = CurveFitRoutines.Transform(PlotParms.YTransNo, Psi)
+        Kappa = CurveFitRoutines.Untransform(PlotParms.YTransNo, Psi)
 
         If Responses(ObsIndex) = -1.7E+308 Or Kappa = -1.7E+308 Then
             YValues(ObsIndex) = -1.7E+308
@@ -82,19 +82,19 @@ Partial Friend NotInheritable Class RegressionEngine
                 If ObsIndex Mod 100 = 0 Then ProgressReporter.DoEvents()
 
                 If Group2 > 0 Then
-                    CellWriter.AddWeighted(Offset2, ObsOrder(ObsIndex), Group2)
+                    CellWriter.WriteNumber(Offset2, ObsOrder(ObsIndex), Group2)
                 End If
 
                 If Level > 0 Then
-                    CellWriter.AddWeighted(Kappa, ObsOrder(ObsIndex), Level)
+                    CellWriter.WriteNumber(Kappa, ObsOrder(ObsIndex), Level)
                 End If
 
                 If Slot > 0 Or Bucket > 0 Then
                     If Slot > 0 Then
-                        CellWriter.AddWeighted(Limit, ObsOrder(ObsIndex), Slot)
+                        CellWriter.WriteNumber(Limit, ObsOrder(ObsIndex), Slot)
                     End If
                     If Bucket > 0 Then
-                        CellWriter.AddWeighted(Bias, ObsOrder(ObsIndex), Bucket)
+                        CellWriter.WriteNumber(Bias, ObsOrder(ObsIndex), Bucket)
                     End If
                 End If
             Next ObsIndex
@@ -121,13 +121,13 @@ Partial Friend NotInheritable Class RegressionEngine
             Bias = Psi + ScaleFactor
             Limit = Psi - ScaleFactor
 
-            Kappa = CurveFitRoutines.Transform(PlotParms.YTransNo, Psi)
-            Limit = CurveFitRoutines.Transform(PlotParms.YTransNo, Limit)
-            Bias = CurveFitRoutines.Transform(PlotParms.YTransNo, Bias)
+            Kappa = CurveFitRoutines.Untransform(PlotParms.YTransNo, Psi)
+            Limit = CurveFitRoutines.Untransform(PlotParms.YTransNo, Limit)
+            Bias = CurveFitRoutines.Untransform(PlotParms.YTransNo, Bias)
             If RowCount <> 0 Then
-                Kappa = CurveFitRoutines.Specific_Test(PlotParms.YTransNo, Kappa, PlotParms.Sgm2, PlotParms.LogSgm2)
-                Limit = CurveFitRoutines.Specific_Test(PlotParms.YTransNo, Limit, PlotParms.Sgm2, PlotParms.LogSgm2)
-                Bias = CurveFitRoutines.Specific_Test(PlotParms.YTransNo, Bias, PlotParms.Sgm2, PlotParms.LogSgm2)
+                Kappa = CurveFitRoutines.BiasCorrect(PlotParms.YTransNo, Kappa, PlotParms.Sgm2, PlotParms.LogSgm2)
+                Limit = CurveFitRoutines.BiasCorrect(PlotParms.YTransNo, Limit, PlotParms.Sgm2, PlotParms.LogSgm2)
+                Bias = CurveFitRoutines.BiasCorrect(PlotParms.YTransNo, Bias, PlotParms.Sgm2, PlotParms.LogSgm2)
             End If
             ' A decreasing transform reverses the limits, so swap to keep Bias as the upper limit
             ' and Limit as the lower.
@@ -244,15 +244,15 @@ Partial Friend NotInheritable Class RegressionEngine
                 ' Confidence level label, e.g. Alpha=0.05 gives 95.
                 TextBuffer = Format(100.0 * (1.0 - PlotParms.Alpha), StringTable.GetString(896481)) + StringTable.GetString(29085)
 
-                ReportPrinter.Invoke(Messages(27), 0, "", 0, Messages(26), 0, Messages(29) + StringTable.GetString(50054) + TextBuffer, 0, Messages(35) + StringTable.GetString(50054) + TextBuffer, 0, Report)
-                ReportPrinter.Invoke(Messages(28), 0, ReportSettings.Columns(MaxIter), 0, Messages(34), 0, Messages(34), 0, Messages(34), 0, Messages(33), 0, Report)
+                ReportPrinter.WriteRow(Messages(27), 0, "", 0, Messages(26), 0, Messages(29) + StringTable.GetString(50054) + TextBuffer, 0, Messages(35) + StringTable.GetString(50054) + TextBuffer, 0, Report)
+                ReportPrinter.WriteRow(Messages(28), 0, ReportSettings.Columns(MaxIter), 0, Messages(34), 0, Messages(34), 0, Messages(34), 0, Messages(33), 0, Report)
 
                 ReportPrinter.ApplyFormatting(Report, 0, 0)
             End If
 
             ComputeObservation()
 
-            ReportPrinter.Invoke(ObsOrder(ObsIndex), 0, FinalValues(ObsIndex), DecimalPlaces, Kappa, DecimalPlaces, Limit, DecimalPlaces, Bias, DecimalPlaces, Offset2, DecimalPlaces, Report)
+            ReportPrinter.WriteRow(ObsOrder(ObsIndex), 0, FinalValues(ObsIndex), DecimalPlaces, Kappa, DecimalPlaces, Limit, DecimalPlaces, Bias, DecimalPlaces, Offset2, DecimalPlaces, Report)
 
             ' Resetting Tier here reprints the headers on the next page.
             If ReportSettings.PageLayout.CurrentPage = ReportSettings.PageLayout.PageLimit Then

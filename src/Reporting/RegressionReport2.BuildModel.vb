@@ -8,8 +8,8 @@ Partial Friend NotInheritable Class RegressionReport2
         _optionItems = options
         _panelForm = panel
         ReportPrinter.InitializeRuler(_printTarget.TitleRuler)
-        FitArrayHelper.ClearArray(_scatterInputB)
-        FitArrayHelper.ClearArray(_scatterInputA)
+        FitArrayHelper.ResetInput(_scatterInputB)
+        FitArrayHelper.ResetInput(_scatterInputA)
         ReDim _sectionList(1)
         FitArrayHelper.ResizeArray(3, _scatterPlots)
         ReDim _headerTexts(4)
@@ -57,13 +57,13 @@ Partial Friend NotInheritable Class RegressionReport2
             Else
                 _zeroIndex = 2
             End If
-            .FmtCorr = ValueFormatter.FormatLevel(_optionItems(250).Value(0), _zeroIndex)
-            .FmtMean = ValueFormatter.FormatLevel(_optionItems(249).Value(0), _zeroIndex)
-            .FmtBeta = ValueFormatter.FormatLevel(_optionItems(251).Value(0), _zeroIndex)
-            .FmtT = ValueFormatter.FormatLevel(_optionItems(252).Value(0), _zeroIndex)
-            .FmtPr = ValueFormatter.FormatLevel(_optionItems(253).Value(0), _zeroIndex)
-            .FmtMS = ValueFormatter.FormatLevel(_optionItems(254).Value(0), _zeroIndex)
-            .FmtY = ValueFormatter.FormatLevel(_optionItems(259).Value(0), _zeroIndex)
+            .FmtCorr = ValueFormatter.GetFormat(_optionItems(250).Value(0), _zeroIndex)
+            .FmtMean = ValueFormatter.GetFormat(_optionItems(249).Value(0), _zeroIndex)
+            .FmtBeta = ValueFormatter.GetFormat(_optionItems(251).Value(0), _zeroIndex)
+            .FmtT = ValueFormatter.GetFormat(_optionItems(252).Value(0), _zeroIndex)
+            .FmtPr = ValueFormatter.GetFormat(_optionItems(253).Value(0), _zeroIndex)
+            .FmtMS = ValueFormatter.GetFormat(_optionItems(254).Value(0), _zeroIndex)
+            .FmtY = ValueFormatter.GetFormat(_optionItems(259).Value(0), _zeroIndex)
             With .Rob
                 .Active = 0
             End With
@@ -178,7 +178,7 @@ Partial Friend NotInheritable Class RegressionReport2
             ' explicit model string from option 245 and its order from option 244.
             Select Case .Mdl.MaxOrder
                 Case 0, 1, 2, 3, 4
-                    Call ModelInitializer.EstimateMaxOrder(.Mdl)
+                    Call ModelInitializer.BuildDefaultModel(.Mdl)
                 Case Else
                     .Mdl.InModel = _optionItems(245).Value(0)
                     .Mdl.MaxOrder = _
@@ -227,7 +227,7 @@ Partial Friend NotInheritable Class RegressionReport2
                 Call ModelUtilities2.BuildContrastMatrices(.NumNXVars, .NumCXVars, .Mdl)
                 .FormError = .Mdl.FormError
                 If Len(.FormError) > 0 Then GoTo L2
-                Call RegressionSolver.ScaleData(_analysis, _panelForm)
+                Call RegressionSolver.DropRedundantTerms(_analysis, _panelForm)
                 If Len(.FormError) > 0 Then GoTo L2
                 Call RowPredictor.FitCochraneOrcutt(_analysis, _panelForm)
                 If Len(.FormError) > 0 Then GoTo L2
@@ -244,7 +244,7 @@ Partial Friend NotInheritable Class RegressionReport2
                         ' The submodel receives the full model after BuildSubModel and before it
                         ' is estimated.
                         _subModel.Mdl = .Mdl.Clone
-                        Call RegressionSolver.EstimateSubModel(_analysis, _subModel)
+                        Call RegressionSolver.CountSubModelCoefficients(_analysis, _subModel)
                         Call RegressionEngine2.SweepAndSolve(_analysis)
                         Call RegressionEngine2.ComputeFitStatistics(_analysis, _panelForm)
                         If .CO.Rho <> 1 Then

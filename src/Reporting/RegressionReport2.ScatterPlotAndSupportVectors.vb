@@ -10,9 +10,9 @@ Namespace Reporting
             Dim SpFrmData As ScatterPlots.SpInParmsType
 
             SpFrmData.Formtype = FENBEFEN.Enums._FormType.ScatPlotFrm1
-            SpFrmData.VariableLabels = CType(_optionItems(VarLabelItem).C(0), Integer)
+            SpFrmData.VariableLabels = CType(_optionItems(VarLabelItem).Values(0), Integer)
 
-            SpFrmData.EditInteractive = CType(_optionItems(Shape).C(0), Integer)
+            SpFrmData.EditInteractive = CType(_optionItems(Shape).Values(0), Integer)
             SpFrmData.PlotSubType = _optionItems(G).PlotSubType
             SpFrmData.ShowRadiusPct = _optionItems(G).ShowRadiusPct 'True/False
             SpFrmData.ShowAlpha = _optionItems(G).ShowAlpha 'True/False
@@ -128,10 +128,10 @@ Namespace Reporting
                             ' Lag plot: the point is skipped when either the previous or the
                             ' current studentized residual is missing, so the first valid row
                             ' never gives a point.
-                            If (Not _previousXValue = -1.7E+308 And Not _currentRow.Interval.RStud = -1.7E+308) Then
+                            If (Not _previousXValue = -1.7E+308 And Not _currentRow.Pred.Residual = -1.7E+308) Then
                                 NumArray += 1
                                 With XArray(NumArray)
-                                    .Y = _currentRow.Interval.RStud
+                                    .Y = _currentRow.Pred.Residual
                                     .X = _previousXValue
                                     .Group = 1
                                     .W = 1
@@ -141,12 +141,12 @@ Namespace Reporting
                             End If
                             ' The lag moves on even when the current value is missing, so the row
                             ' after a missing residual is skipped as well.
-                            _previousXValue = _currentRow.Interval.RStud
+                            _previousXValue = _currentRow.Pred.Residual
 
                         Case 2
                             NumArray += 1
                             With XArray(NumArray)
-                                .Y = _currentRow.Interval.RStud
+                                .Y = _currentRow.Pred.Residual
                                 ' X is the loop position R, not the data row Z, so rows left out
                                 ' of the fit leave gaps on the axis.
                                 .X = R 'Row Number
@@ -159,8 +159,8 @@ Namespace Reporting
                         Case 4
                             NumArray += 1
                             With XArray(NumArray)
-                                .Y = _currentRow.Interval.RStud
-                                .X = _currentRow.Interval.Predicted
+                                .Y = _currentRow.Pred.Residual
+                                .X = _currentRow.Pred.Predicted
                                 .Group = 1
                                 .W = 1
                                 .F = 1
@@ -170,7 +170,7 @@ Namespace Reporting
                         Case 5
                             NumArray += 1
                             With XArray(NumArray)
-                                .Y = _currentRow.Interval.RStud
+                                .Y = _currentRow.Pred.Residual
                                 .X = _currentRow.DesignColumns.Xd(G1)
                                 .Group = 1
                                 .W = 1
@@ -203,7 +203,7 @@ Namespace Reporting
                 ' Shrinks the row count to the filled entries so the plot writer ignores unused
                 ' slots. When no point was made, nothing is written.
                 SpFrmData.NumRows = NumArray
-                Call PlotWriter2.WritePlot(SpFrmData, XArray, _sectionCount, _headerTexts, _optionItems(G).C(0), _
+                Call PlotWriter2.WritePlot(SpFrmData, XArray, _sectionCount, _headerTexts, _optionItems(G).Values(0), _
                 _panelForm)
             End If 'NumArray>0
         End Sub

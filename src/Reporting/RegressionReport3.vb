@@ -148,15 +148,15 @@ Partial Friend NotInheritable Class RegressionReport3
 		_blockSize = CInt(_outputSections(33).ParagraphValues(0))
 
 		SpecParser.ParseIndexList(1, _outputSections(1).ParagraphValues(0), _
-		   ReportSettings.ActiveSkin, _varCount, _responseIndexes, _
+		   ReportSettings.SheetColumnCount, _varCount, _responseIndexes, _
 		   False, "")
 
 		SpecParser.ParseIndexList(0, _outputSections(2).ParagraphValues(0), _
-				ReportSettings.ActiveSkin, _termCount, _variableIndexes, _
+				ReportSettings.SheetColumnCount, _termCount, _variableIndexes, _
 			   False, "")
 
 		SpecParser.ParseIndexList(0, _outputSections(3).ParagraphValues(0), _
-			   ReportSettings.ActiveSkin, _predictorCount, _groupIndexes, _
+			   ReportSettings.SheetColumnCount, _predictorCount, _groupIndexes, _
 			   False, "")
 
 		' An empty term list together with an empty group list raises error 32766. The handler
@@ -208,8 +208,8 @@ Partial Friend NotInheritable Class RegressionReport3
 		ProgressReporter.DoEvents()
 		ReDim _valueCells(_variableCount)
 		For _rowCursor = 1 To _variableCount
-			_columnHeaders(_rowCursor) = Trim(CellWriter.ComputeLimit(0, 0, 0, _permutation(_rowCursor)))
-			_fieldNames(_rowCursor) = Trim(CellWriter.ComputeLimit(_groupCount, 0, 0, _permutation(_rowCursor)))
+			_columnHeaders(_rowCursor) = Trim(CellWriter.GetVariableName(0, 0, 0, _permutation(_rowCursor)))
+			_fieldNames(_rowCursor) = Trim(CellWriter.GetVariableName(_groupCount, 0, 0, _permutation(_rowCursor)))
 			_valueCells(_rowCursor).VarNo = _permutation(_rowCursor)
 			_variableNames(_permutation(_rowCursor)) = _fieldNames(_rowCursor)
 		Next
@@ -298,7 +298,7 @@ Partial Friend NotInheritable Class RegressionReport3
 		If _detailRows > 0 Then
 			ReportPrinter.WriteBlankLine(_textFormat)
 			_textFormat.FirstSectionTitle = 1
-			ReportPrinter.ResolveSettings(_detailRows, _messages(30), 30, 31, 9, _predictorNames, _columnCount, _messages, _rulers, _sectionTypes, _textFormat)
+			ReportPrinter.WritePictureSection(_detailRows, _messages(30), 30, 31, 9, _predictorNames, _columnCount, _messages, _rulers, _sectionTypes, _textFormat)
 		End If
 		ProgressReporter.DoEvents()
 

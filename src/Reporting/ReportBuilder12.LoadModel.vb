@@ -55,13 +55,13 @@ Namespace Reporting
             DoubleFlag = _bandItems(11).ParagraphValues(0)
             ' An option value of 1 becomes 0, and any other value becomes 2.
             If DoubleFlag = 1 Then DoubleFlag = 0 Else DoubleFlag = 2
-            YFormat = ValueFormatter.FormatLevel(_bandItems(27).ParagraphValues(0), DoubleFlag)
-            _outputPath = ValueFormatter.FormatLevel(_bandItems(28).ParagraphValues(0), DoubleFlag)
-            _formatCode = ValueFormatter.FormatLevel(_bandItems(29).ParagraphValues(0), DoubleFlag)
-            _languageCode = ValueFormatter.FormatLevel(_bandItems(30).ParagraphValues(0), DoubleFlag)
-            XFormat = ValueFormatter.FormatLevel(_bandItems(31).ParagraphValues(0), DoubleFlag)
-            _yLabel = ValueFormatter.FormatLevel(_bandItems(32).ParagraphValues(0), DoubleFlag)
-            _titleText = ValueFormatter.FormatLevel(_bandItems(44).ParagraphValues(0), DoubleFlag)
+            YFormat = ValueFormatter.GetFormat(_bandItems(27).ParagraphValues(0), DoubleFlag)
+            _outputPath = ValueFormatter.GetFormat(_bandItems(28).ParagraphValues(0), DoubleFlag)
+            _formatCode = ValueFormatter.GetFormat(_bandItems(29).ParagraphValues(0), DoubleFlag)
+            _languageCode = ValueFormatter.GetFormat(_bandItems(30).ParagraphValues(0), DoubleFlag)
+            XFormat = ValueFormatter.GetFormat(_bandItems(31).ParagraphValues(0), DoubleFlag)
+            _yLabel = ValueFormatter.GetFormat(_bandItems(32).ParagraphValues(0), DoubleFlag)
+            _titleText = ValueFormatter.GetFormat(_bandItems(44).ParagraphValues(0), DoubleFlag)
             HeaderLevels = _bandItems(9).ParagraphValues(0)
             _trialIndex = _bandItems(10).ParagraphValues(0)
             _pivotColumn = _bandItems(4).ParagraphValues(0)
@@ -380,7 +380,7 @@ Namespace Reporting
                 _dataSet.ModelType = 10
                 ProcessSkippingExcluded()
             End If
-            ' Reset here so the check before ResolveSettings reflects only the plot steps that
+            ' Reset here so the check before WritePictureSection reflects only the plot steps that
             ' follow.
             _bootstrapCount = 0
 
@@ -391,7 +391,7 @@ Namespace Reporting
                     If Not (_dataSet.ReportData.Intercept = 1 And _dataSet.CurrentX = 1) Then
                         ' Lets the form process pending events between plots.
                         ProgressReporter.DoEvents()
-                        FillPlotData(_dataSet.CurrentX, 3, 104, 105, 9)
+                        WritePredictionPlot(_dataSet.CurrentX, 3, 104, 105, 9)
                     End If
                 Next
             End If
@@ -403,7 +403,7 @@ Namespace Reporting
                     _dataSet.CurrentX = _subModel.ActiveIndex(_colorIndex)
                     If Not (_dataSet.ReportData.Intercept = 1 And _dataSet.CurrentX = 1) Then
                         ProgressReporter.DoEvents()
-                        FillPlotData(_dataSet.CurrentX, 0, 108, 109, 9)
+                        WritePredictionPlot(_dataSet.CurrentX, 0, 108, 109, 9)
                     End If
                 Next
             End If
@@ -415,7 +415,7 @@ Namespace Reporting
                     _dataSet.CurrentX = _subModel.ActiveIndex(_colorIndex)
                     If Not (_dataSet.ReportData.Intercept = 1 And _dataSet.CurrentX = 1) Then
                         ProgressReporter.DoEvents()
-                        FillPlotData(_dataSet.CurrentX, 1, 108, 109, 9)
+                        WritePredictionPlot(_dataSet.CurrentX, 1, 108, 109, 9)
                     End If
                 Next
             End If
@@ -427,18 +427,18 @@ Namespace Reporting
                     _dataSet.CurrentX = _subModel.ActiveIndex(_colorIndex)
                     If Not (_dataSet.ReportData.Intercept = 1 And _dataSet.CurrentX = 1) Then
                         ProgressReporter.DoEvents()
-                        FillPlotData(_dataSet.CurrentX, 2, 108, 109, 9)
+                        WritePredictionPlot(_dataSet.CurrentX, 2, 108, 109, 9)
                     End If
                 Next
             End If
 
-            If (_bandItems(128).ParagraphValues(0) = 1) Then WriteResidualPlots()
-            If (_bandItems(138).ParagraphValues(0) = 1) Then WriteSurvivalPlots()
-            If (_bandItems(139).ParagraphValues(0) = 1) Then WriteHazardPlots()
+            If (_bandItems(128).ParagraphValues(0) = 1) Then WriteRocCurve()
+            If (_bandItems(138).ParagraphValues(0) = 1) Then WriteSensitivitySpecificityPlot()
+            If (_bandItems(139).ParagraphValues(0) = 1) Then WriteSensitivitySumPlot()
 
             If (_bootstrapCount > 0) Then
                 _report.FirstSectionTitle = 1
-                ReportPrinter.ResolveSettings(_bootstrapCount, _noteLines(19), 19, 19, 3, _plotLabels, _sectionCount, _noteLines, _rulers, _sectionList, _report)
+                ReportPrinter.WritePictureSection(_bootstrapCount, _noteLines(19), 19, 19, 3, _plotLabels, _sectionCount, _noteLines, _rulers, _sectionList, _report)
             End If
             ReportPrinter.ReserveSectionSlots(_bitMask, _sectionCount, _sectionList, _noteLines)
             _panelForm.WriteProcSettingsReport(1, _report)

@@ -160,10 +160,10 @@ Partial Friend NotInheritable Class ReportBuilder19
                        _formatStrings(_rowIndex2) = StringTable.GetString(949498)
                     End If
                  Case Else
-                    ' A nonzero cell value selects index value - 1, so 3 gives FormatIndex(2, 20,
+                    ' A nonzero cell value selects index value - 1, so 3 gives GetDecimalFormat(2, 20,
                     ' True).
                     _formatStrings(_rowIndex2) = _
-                       IndexHelper.FormatIndex(_columnCount - 1, 20, True)
+                       IndexHelper.GetDecimalFormat(_columnCount - 1, 20, True)
               End Select
            End If
         Next
@@ -583,7 +583,7 @@ Partial Friend NotInheritable Class ReportBuilder19
 
         If _nodeLimit > 0 Then
            _headerType.FirstSectionTitle = 1
-           ReportPrinter.ResolveSettings(_nodeLimit, _categoryNames(13), 13, 13, 3, _columnHeaders, _activeSections, _categoryNames, _rulers, _sections, _headerType)
+           ReportPrinter.WritePictureSection(_nodeLimit, _categoryNames(13), 13, 13, 3, _columnHeaders, _activeSections, _categoryNames, _rulers, _sections, _headerType)
         End If
 
         ReportPrinter.ReserveSectionSlots(_exportFormat, _activeSections, _sections, _categoryNames)

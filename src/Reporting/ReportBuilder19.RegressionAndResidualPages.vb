@@ -45,9 +45,9 @@ Namespace Reporting
 					_rowValues(3) = ValueFormatter.FormatValue(.ResidM0, _formatStrings(2))
 					' The absolute value is used so that residuals of equal size but opposite sign
 					' get the same magnitude. It is scaled against the largest value, MaxResidM0.
-					_rowValues(4) = ValueFormatter.FormatInRange(System.Math.Abs(.ResidM0), _analysisData.MaxResidM0, 15)
+					_rowValues(4) = ValueFormatter.FormatBar(System.Math.Abs(.ResidM0), _analysisData.MaxResidM0, 15)
 					_rowValues(5) = ValueFormatter.FormatValue(.ResidM, _formatStrings(2))
-					_rowValues(6) = ValueFormatter.FormatInRange(System.Math.Abs(.ResidM), _model.MaxResidM, 15)
+					_rowValues(6) = ValueFormatter.FormatBar(System.Math.Abs(.ResidM), _model.MaxResidM, 15)
 				End With
 
 				'********************* V A R I A B L E *********************************
@@ -64,16 +64,16 @@ Namespace Reporting
 					NoteWriter.AppendText(_notesPanel.RichTextBox_Notes, StringTable.GetString(659918))
 					ReportPrinter.WriteSectionTitle(StringTable.GetString(659918), 0, _headerType)
 					ReportPrinter.ApplyTabStops(_rulers(16), _headerType)
-					ReportPrinter.Invoke("", 0, "", 0, StringTable.GetString(958769), 0, "", 0, "", 0, "", 0, _headerType)
-					ReportPrinter.Invoke("", 0, "", 0, StringTable.GetString(958778), 0, "", 0, StringTable.GetString(958778), 0, "", 0, _headerType)
-					ReportPrinter.Invoke(StringTable.GetString(553675), 0, _analysisData.TimeLabel, 0, StringTable.GetString(57007), 0, "", 0, StringTable.GetString(57007), 0, "", 0, _headerType)
+					ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(958769), 0, "", 0, "", 0, "", 0, _headerType)
+					ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(958778), 0, "", 0, StringTable.GetString(958778), 0, "", 0, _headerType)
+					ReportPrinter.WriteRow(StringTable.GetString(553675), 0, _analysisData.TimeLabel, 0, StringTable.GetString(57007), 0, "", 0, StringTable.GetString(57007), 0, "", 0, _headerType)
 
 					ReportPrinter.ApplyFormatting(_headerType, 0, 0)
 
 				End If
 				' _columnGap goes only on the row number and magnitude columns. The heading rows
 				' use 0.
-				ReportPrinter.Invoke(_rowValues(1), _columnGap, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _headerType)
+				ReportPrinter.WriteRow(_rowValues(1), _columnGap, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _headerType)
 				_linesOnPage += 1
 				' Resetting the counter makes the next row start with the heading again.
 				If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit Then
@@ -121,13 +121,13 @@ Namespace Reporting
 					_rowValues(2) = ValueFormatter.FormatValue(.Time, _formatStrings(8))
 
 					_rowValues(3) = ValueFormatter.FormatValue(.ResidC, _formatStrings(2))
-					_rowValues(4) = ValueFormatter.FormatInRange(System.Math.Abs(.ResidC), _model.MaxResidC, 15)
+					_rowValues(4) = ValueFormatter.FormatBar(System.Math.Abs(.ResidC), _model.MaxResidC, 15)
 
 					_rowValues(5) = ValueFormatter.FormatValue(.ResidM, _formatStrings(2))
-					_rowValues(6) = ValueFormatter.FormatInRange(System.Math.Abs(.ResidM), _model.MaxResidM, 15)
+					_rowValues(6) = ValueFormatter.FormatBar(System.Math.Abs(.ResidM), _model.MaxResidM, 15)
 
 					_rowValues(7) = ValueFormatter.FormatValue(.ResidD, _formatStrings(2))
-					_rowValues(8) = ValueFormatter.FormatInRange(System.Math.Abs(.ResidD), _model.MaxResidD, 15)
+					_rowValues(8) = ValueFormatter.FormatBar(System.Math.Abs(.ResidD), _model.MaxResidD, 15)
 				End With
 
 				'********************* V A R I A B L E *********************************

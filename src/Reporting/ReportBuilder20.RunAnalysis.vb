@@ -53,10 +53,10 @@ Partial Friend NotInheritable Class ReportBuilder20
         ' other value takes slot 50 and forces the factor count to zero.
         Select Case _chartStyles(48).Values(0)
             Case 0
-                SpecParser.ParseIndexList(1, _chartStyles(1).Values(0), ReportSettings.ActiveSkin, _tableColumns, _rankCounts, False, "")
+                SpecParser.ParseIndexList(1, _chartStyles(1).Values(0), ReportSettings.SheetColumnCount, _tableColumns, _rankCounts, False, "")
                 ColumnWriter.ReadFactors(_factorLevels, 2, 0, _data.FactorCount, _chartStyles)
             Case Else
-                SpecParser.ParseIndexList(1, _chartStyles(50).Values(0), ReportSettings.ActiveSkin, _tableColumns, _rankCounts, False, "")
+                SpecParser.ParseIndexList(1, _chartStyles(50).Values(0), ReportSettings.SheetColumnCount, _tableColumns, _rankCounts, False, "")
                 _data.FactorCount = 0
         End Select
 
@@ -199,7 +199,7 @@ L2900:
 
         If _fontSize <> 0 Then
             _reportSection.FirstSectionTitle = 1
-            ReportPrinter.ResolveSettings(_endRow, StringTable.GetString(800610), 101, 118, 9,
+            ReportPrinter.WritePictureSection(_endRow, StringTable.GetString(800610), 101, 118, 9,
                 _summaryValues, _rulerCount, _columnHeaders, _rulers, _sectionList, _reportSection)
         End If
 
@@ -215,7 +215,7 @@ L2900:
         If _sectionEnd = 0 Then WriteSupportVectorReport()
         If _boxHeight <> 0 Then
             _reportSection.FirstSectionTitle = 1
-            ReportPrinter.ResolveSettings(_startRow, StringTable.GetString(806550), 120, 119, 9, _
+            ReportPrinter.WritePictureSection(_startRow, StringTable.GetString(806550), 120, 119, 9, _
                 _summaryLabels, _rulerCount, _columnHeaders, _rulers, _sectionList, _reportSection)
         End If
 
@@ -255,13 +255,13 @@ L2900:
         _statsResult.PageFlag = _correlationMatrices.ParamPos(19)
         _scatterPlotMode.ConnectPoints = _chartStyles(52).Values(0)
 
-        _startColumn = CellWriter.GetCount()
-        _printWidth = 1
-        _printHeight = _startColumn
+        _caseRowCount = CellWriter.GetCount()
+        _firstRow = 1
+        _lastRow = _caseRowCount
 
         _probThreshold = MathHelper.ReadDouble(_chartStyles(8).Values(0))
         _statsResult.Threshold = _correlationMatrices.ProbThreshold
-        _variableName = Format(_probThreshold, _numberFormats.AlphaTitle)
+        _alphaText = Format(_probThreshold, _numberFormats.AlphaTitle)
 
         _tolerance = MathHelper.ReadDouble(_chartStyles(121).Values(0))
         _titleSuffix = Format(_tolerance, _numberFormats.AlphaTitle)

@@ -5,7 +5,7 @@ Partial Friend NotInheritable Class ReportBuilder20
     ''' Nothing for strings and objects) until it is assigned.
     ''' </summary>
     Dim _probThreshold As Double
-    Dim _variableName As String
+    Dim _alphaText As String
     Dim _data As Factors.AnalysisModel
     Dim _tolerance As Double
 
@@ -109,7 +109,7 @@ Partial Friend NotInheritable Class ReportBuilder20
     Dim _lastIndex As Integer
     Dim _startRow As Integer
     Dim _endRow As Integer
-    Dim _startColumn As Integer
+    Dim _caseRowCount As Integer
     Dim _endColumn As Integer
     Dim _tableColumns As Integer
     Dim _chartStyles() As ReportTypes.CellRecord
@@ -122,8 +122,8 @@ Partial Friend NotInheritable Class ReportBuilder20
     Dim _formattedText As String
     Dim _precision As Integer
     Dim _textLines() As String
-    Dim _printWidth As Integer
-    Dim _printHeight As Integer
+    Dim _firstRow As Integer
+    Dim _lastRow As Integer
     Dim _columnHeaders() As String
     ''' <summary>
     ''' An upper bound of 18 gives 19 rulers, indexes 0 through 18.
@@ -147,7 +147,7 @@ Partial Friend NotInheritable Class ReportBuilder20
     Dim _sumOfSquares() As Double
     Dim _totalsByGroup() As Double
     Dim _storageMode As SectionVariable.StorageType
-    Dim _criticalValue As Double
+    Dim _valueSum As Double
     Dim _sampleMax As Integer
     Dim _tableValues(,) As Object
     Dim _rowCount As Integer

@@ -19,7 +19,7 @@ Partial Friend NotInheritable Class ReportBuilder22
         ReportPrinter.WriteRow(ResourceStrings.GetText(799228), 0, ResourceStrings.GetText(797856), 0, ResourceStrings.GetText(650404), 0, ResourceStrings.GetText(799939), 0, ResourceStrings.GetText(800021), 0, ResourceStrings.GetText(799438), 0, ResourceStrings.GetText(799963),
                        0, ResourceStrings.GetText(37189) & RegressionData.AlphaTestsStr & ResourceStrings.GetText(920129), 0, _document)
         ReportPrinter.ApplyFormatting(_document, 0, 0)
-        If RegressionData.Model2.NoInt = 0 Then ReportPrinter.Invoke(ResourceStrings.GetText(387269), 0, 1 - RegressionData.Model2.NoInt, BlankSpan, "", 0, NumberFormatter.FormatValue(RegressionData.SSMean, RegressionData.Fmt(6)), BlankSpan, NumberFormatter.FormatValue(RegressionData.SSMean, RegressionData.Fmt(6)), BlankSpan, _document)
+        If RegressionData.Model2.NoInt = 0 Then ReportPrinter.WriteRow(ResourceStrings.GetText(387269), 0, 1 - RegressionData.Model2.NoInt, BlankSpan, "", 0, NumberFormatter.FormatValue(RegressionData.SSMean, RegressionData.Fmt(6)), BlankSpan, NumberFormatter.FormatValue(RegressionData.SSMean, RegressionData.Fmt(6)), BlankSpan, _document)
         ' Reset to the -1.7E+308 sentinel so the model row never shows a value left from an
         ' earlier run when FRatio is itself the sentinel.
         _dispersionValue = -1.7E+308
@@ -27,7 +27,7 @@ Partial Friend NotInheritable Class ReportBuilder22
             _xMaximum = RegressionData.Nax : _xTickSpacing = RegressionData.DFe
             ' Only computed when error degrees of freedom are positive; the last argument scales
             ' the F ratio by the model degrees of freedom.
-            If _xTickSpacing > 0.0 Then _markerSize = StatMath.EMTest(1.0 - RegressionData.AlphaTests, _xMaximum, _xTickSpacing) : _dispersionValue = 1.0 - StatMath.ProbEM(_markerSize, _xMaximum, _xTickSpacing, _xMaximum * RegressionData.FRatio)
+            If _xTickSpacing > 0.0 Then _markerSize = NormalDistribution.FInverse(1.0 - RegressionData.AlphaTests, _xMaximum, _xTickSpacing) : _dispersionValue = 1.0 - NormalDistribution.NoncentralFProb(_markerSize, _xMaximum, _xTickSpacing, _xMaximum * RegressionData.FRatio)
         End If
         ReportPrinter.WriteRow(ResourceStrings.GetText(584088), 0, RegressionData.Nax, BlankSpan, NumberFormatter.FormatValue(RegressionData.RSquare, RegressionData.Fmt(2)), BlankSpan, NumberFormatter.FormatValue(RegressionData.SSModel, RegressionData.Fmt(6)), BlankSpan,
                        NumberFormatter.FormatValue(RegressionData.MSModel, RegressionData.Fmt(6)), BlankSpan, NumberFormatter.FormatValue(RegressionData.FRatio, RegressionData.Fmt(12)), BlankSpan,
@@ -62,7 +62,7 @@ Partial Friend NotInheritable Class ReportBuilder22
                 ' use the -1.7E+308 sentinel, as the model row does.
                 If RegressionData.MSError > 0.0 Then
                     _axisPadding = _convergenceTolerance / RegressionData.MSError : _lineWidth = 1.0 - StatMath.ComputeRatio(_axisPadding, _xMinimum, RegressionData.DFe)
-                    If RegressionData.DFe > 0.0 Then _markerSize = StatMath.EMTest(1.0 - RegressionData.AlphaTests, _xMinimum, RegressionData.DFe) : _dispersionValue = 1.0 - StatMath.ProbEM(_markerSize, _xMinimum, RegressionData.DFe, _xMinimum * _axisPadding)
+                    If RegressionData.DFe > 0.0 Then _markerSize = NormalDistribution.FInverse(1.0 - RegressionData.AlphaTests, _xMinimum, RegressionData.DFe) : _dispersionValue = 1.0 - NormalDistribution.NoncentralFProb(_markerSize, _xMinimum, RegressionData.DFe, _xMinimum * _axisPadding)
                 Else
                     _axisPadding = -1.7E+308 : _lineWidth = -1.7E+308 : _dispersionValue = -1.7E+308
                 End If
@@ -77,11 +77,11 @@ Partial Friend NotInheritable Class ReportBuilder22
         ' Slot 3 is reused as scratch; the error share is 1 - RSquare, blank when RSquare is
         ' negative.
         If RegressionData.RSquare >= 0.0 Then _rowValues(3) = NumberFormatter.FormatValue(1.0 - RegressionData.RSquare, RegressionData.Fmt(2)) Else _rowValues(3) = ""
-        ReportPrinter.Invoke(ResourceStrings.GetText(340974), 0, RegressionData.DFe, BlankSpan, _rowValues(3), BlankSpan, NumberFormatter.FormatValue(RegressionData.SSError, RegressionData.Fmt(6)), BlankSpan, NumberFormatter.FormatValue(RegressionData.MSError, RegressionData.Fmt(6)), BlankSpan, _document)
+        ReportPrinter.WriteRow(ResourceStrings.GetText(340974), 0, RegressionData.DFe, BlankSpan, _rowValues(3), BlankSpan, NumberFormatter.FormatValue(RegressionData.SSError, RegressionData.Fmt(6)), BlankSpan, NumberFormatter.FormatValue(RegressionData.MSError, RegressionData.Fmt(6)), BlankSpan, _document)
         If RegressionData.Model2.NoInt = 0 Then _rowValues(3) = ResourceStrings.GetText(851282) Else _rowValues(3) = ResourceStrings.GetText(553682)
         ' Total degrees of freedom are N - 1 with an intercept and N without, and its share is
         ' always 1.
-        ReportPrinter.Invoke(_rowValues(3), 0, RegressionData.N + RegressionData.Model2.NoInt - 1, BlankSpan, NumberFormatter.FormatValue(1, RegressionData.Fmt(2)), BlankSpan, NumberFormatter.FormatValue(RegressionData.SSTotal, RegressionData.Fmt(6)), BlankSpan, NumberFormatter.FormatValue(RegressionData.MSTotal, RegressionData.Fmt(6)), BlankSpan, _document)
+        ReportPrinter.WriteRow(_rowValues(3), 0, RegressionData.N + RegressionData.Model2.NoInt - 1, BlankSpan, NumberFormatter.FormatValue(1, RegressionData.Fmt(2)), BlankSpan, NumberFormatter.FormatValue(RegressionData.SSTotal, RegressionData.Fmt(6)), BlankSpan, NumberFormatter.FormatValue(RegressionData.MSTotal, RegressionData.Fmt(6)), BlankSpan, _document)
         ReportPrinter.WriteSectionBreaks(_document)
     End Sub
 

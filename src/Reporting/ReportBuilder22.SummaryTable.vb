@@ -52,13 +52,13 @@ Namespace Reporting
 					' Sequential F for the first RowIndex terms, e.g. R² 0.5, 2 terms, 20 residual
 					' df gives (0.5/2)/(0.5/20) = 10.
 					_effectA = Results.Mat.Sqr2(_rowIndex) / _sectionDfA / ((1.0 - Results.Mat.Sqr2(_rowIndex)) / _residualDfA)
-					_effectB = 1.0 - NormalDistribution.ComputeRatio(_effectA, _sectionDfA, _residualDfA)
+					_effectB = 1.0 - NormalDistribution.FCdf(_effectA, _sectionDfA, _residualDfA)
 				End If
 				If _sectionDfB > 0.0 AndAlso _residualDfB > 0.0 AndAlso 1.0 - Results.RSquare > 0.0 Then
 					' Partial F for the terms after this row, e.g. full R² 0.6, this row 0.5, 3
 					' later terms, DFe 20 gives (0.1/3)/(0.4/20) ≈ 1.67.
 					_effectC = (Results.RSquare - Results.Mat.Sqr2(_rowIndex)) / _sectionDfB / ((1.0 - Results.RSquare) / _residualDfB)
-					_effectD = 1.0 - NormalDistribution.ComputeRatio(_effectC, _sectionDfB, _residualDfB)
+					_effectD = 1.0 - NormalDistribution.FCdf(_effectC, _sectionDfB, _residualDfB)
 				End If
 				_rowValues(2) = ValueFormatter.FormatValue(Results.Mat.Sqr2(_rowIndex), Results.Fmt(2))
 				_rowValues(3) = ValueFormatter.FormatValue(_effectA, Results.Fmt(12))
@@ -82,13 +82,13 @@ Namespace Reporting
 
 		Private Sub AppendNotes()
 			PictureCount = 0
-			If _controlItems(3).VRow(0) <> 0 Then
+			If _controlItems(3).Values(0) <> 0 Then
 				If Results.BT.Active <> 0.0 Then
 					' Coefficient 0 is the intercept, plotted only when the model has one.
-					If Results.Mdl.NoInt = 0 Then PlotRenderer.CreateHistogram("", _controlItems(270).VRow(0), _controlItems(271).VRow(0), _controlItems(270).Cw, PictureCount, Headers, Results.BT.Nb, Results.BT.MRB.B(0).X, StringTable.GetString(39112), StringTable.GetString(1163377), _panelForm)
+					If Results.Mdl.NoInt = 0 Then PlotRenderer.CreateHistogram("", _controlItems(270).Values(0), _controlItems(271).Values(0), _controlItems(270).Cw, PictureCount, Headers, Results.BT.Nb, Results.BT.MRB.B(0).X, StringTable.GetString(39112), StringTable.GetString(1163377), _panelForm)
 					For RowIndex = 1 To Results.NAX
 						_rowIndex = Results.i(RowIndex)
-						PlotRenderer.CreateHistogram("", _controlItems(270).VRow(0), _controlItems(271).VRow(0), _controlItems(270).Cw, PictureCount, Headers, Results.BT.Nb, Results.BT.MRB.B(_rowIndex).X, StringTable.GetString(39112), StringTable.GetString(1163406) & Results.Mdl.XLab(_rowIndex) & StringTable.GetString(36888), _panelForm)
+						PlotRenderer.CreateHistogram("", _controlItems(270).Values(0), _controlItems(271).Values(0), _controlItems(270).Cw, PictureCount, Headers, Results.BT.Nb, Results.BT.MRB.B(_rowIndex).X, StringTable.GetString(39112), StringTable.GetString(1163406) & Results.Mdl.XLab(_rowIndex) & StringTable.GetString(36888), _panelForm)
 					Next RowIndex
 				End If
 			End If

@@ -27,7 +27,7 @@ Partial Friend NotInheritable Class ReportBuilder23
         ' they are not trapped.
         On Error GoTo ErrHandler
 
-        ValueTools.LoadGlobals(PD, _notes)
+        ValueTools.LoadLabels(PD, _notes)
 
         ' Job Options
         _analysis.Title1 = _rulerList(252).ParmString(0)
@@ -142,7 +142,7 @@ Partial Friend NotInheritable Class ReportBuilder23
                             _labels(_currentX) = StringTable.GetString(949498)
                         End If
                     Case Else
-                        _labels(_currentX) = IndexHelper.GetLevelLabel(_levelCount - 1, 20, True)
+                        _labels(_currentX) = IndexHelper.GetDecimalFormat(_levelCount - 1, 20, True)
                 End Select
             End If
         Next
@@ -192,7 +192,7 @@ Partial Friend NotInheritable Class ReportBuilder23
             _analysis.Model.Vars(_colIndex) = _factorList(_currentX).Clone
             _analysis.Model.Vars(_colIndex).Fixed = 2
             _analysis.Model.Vars(_colIndex).Var.InternalType = FENBEFEN.Enums._InternalType.TextOrNumeric
-            CellWriter.LoadLevels(_analysis.Model.Vars(_colIndex))
+            CellWriter.PrepareFactor(_analysis.Model.Vars(_colIndex))
         Next
 
         ' _factorList is reused for each single-variable pick from here on. This must stay after
@@ -237,7 +237,7 @@ Partial Friend NotInheritable Class ReportBuilder23
             _analysis.SVar = _colIndex
             _analysis.SRow1 = _factorList(1).Var.VarNo
             _analysis.SLabel = ColumnWriter.FormatFactor(_factorList(1), _legendPosition, 0)
-            CellWriter.LoadLevels(_analysis.Model.Vars(_colIndex))
+            CellWriter.PrepareFactor(_analysis.Model.Vars(_colIndex))
 
             _analysis.STitle = Trim(_rulerList(5).ParmString(0))
             _analysis.STitle2 = Trim(_rulerList(6).ParmString(0))
@@ -447,7 +447,7 @@ Partial Friend NotInheritable Class ReportBuilder23
             WriteSummaryReport()
         End If
 
-        ' Starts from zero for the sections below. ResolveSettings runs only if the count ends
+        ' Starts from zero for the sections below. WritePictureSection runs only if the count ends
         ' above zero.
         _outputCount = 0
         If _rulerList(32).ParmString(0) <> 0 Then
@@ -475,7 +475,7 @@ Partial Friend NotInheritable Class ReportBuilder23
         If _outputCount > 0 Then
 
             _header.FirstSectionTitle = 1
-            Call ReportPrinter.ResolveSettings(_outputCount, _notes(13), 13, 13, 3, _outputNames, _sectionCount, _notes, _rulers, _sections, _header)
+            Call ReportPrinter.WritePictureSection(_outputCount, _notes(13), 13, 13, 3, _outputNames, _sectionCount, _notes, _rulers, _sections, _header)
         End If
 
         Call ReportPrinter.ReserveSectionSlots(_pageOffset, _sectionCount, _sections, _notes)

@@ -39,7 +39,7 @@ Partial Friend NotInheritable Class ReportBuilder24
             If _linesOnPage = 0 Then
                 ShowTitle(xtemp)
                 ' This check runs only when a page title has just been written. Exit Sub then
-                ' skips the method note, the section breaks and ResolveSettings as well as the
+                ' skips the method note, the section breaks and WritePictureSection as well as the
                 ' rows.
                 If _modelResults.BT.Trouble Then
                     ReportPrinter.WriteCells(StringTable.GetString(928400), 0, _header)
@@ -132,7 +132,7 @@ Partial Friend NotInheritable Class ReportBuilder24
             _header.PictureSizeFlag = _modelResults.PictureSizeFlag
             _header.FirstSectionTitle = 1
 
-            ReportPrinter.ResolveSettings(_fontSize, StringTable.GetString(651719), 212, 212, 3, _extraLabels, _sectionIndex, _labelTexts, _rulers, _sectionLists, _header)
+            ReportPrinter.WritePictureSection(_fontSize, StringTable.GetString(651719), 212, 212, 3, _extraLabels, _sectionIndex, _labelTexts, _rulers, _sectionLists, _header)
         End If
     End Sub
 
@@ -178,9 +178,9 @@ Partial Friend NotInheritable Class ReportBuilder24
                 ReportPrinter.WriteSectionTitle(StringTable.GetString(865318), 0, _header)
                 ReportPrinter.ApplyTabStops(RTL, _header)
 
-                ReportPrinter.Invoke("", 0, StringTable.GetString(463147), 0, StringTable.GetString(650404), 0, "", 0, StringTable.GetString(863924), 0, _header)
-                ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(851827), 0, StringTable.GetString(1165916), 0, "", 0, StringTable.GetString(1027440), 0, _header)
-                ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(817933), 0, StringTable.GetString(1165686), 0, StringTable.GetString(851871), 0, StringTable.GetString(1165929), 0, _header)
+                ReportPrinter.WriteRow("", 0, StringTable.GetString(463147), 0, StringTable.GetString(650404), 0, "", 0, StringTable.GetString(863924), 0, _header)
+                ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(851827), 0, StringTable.GetString(1165916), 0, "", 0, StringTable.GetString(1027440), 0, _header)
+                ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(817933), 0, StringTable.GetString(1165686), 0, StringTable.GetString(851871), 0, StringTable.GetString(1165929), 0, _header)
                 ReportPrinter.ApplyFormatting(_header, 0, 0)
 
             End If

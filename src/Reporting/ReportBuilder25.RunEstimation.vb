@@ -13,8 +13,8 @@ Partial Friend NotInheritable Class ReportBuilder25
         Call ReportPrinter.InitializeRuler(_cell.TitleRuler)
         Call FitArrayHelper.ClearScatter(_scatterInput)
         Call FitArrayHelper.ResizePlots(0, _scatterPlots)
-        ReDim _valueCells(ReportSettings.ActiveSkin)
-        ReDim _valueSettings(ReportSettings.ActiveSkin)
+        ReDim _valueCells(ReportSettings.SheetColumnCount)
+        ReDim _valueSettings(ReportSettings.SheetColumnCount)
         ReDim _parameters(3)
         ReDim _valueNames(1)
         ReDim _sectionLists(1)
@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class ReportBuilder25
         ' Errors raised before this line are not routed to ErrR.
         On Error GoTo ErrR
 
-        Call ValueTools.LoadProcedure(TestArea, _sectionNames)
+        Call ValueTools.LoadLabels(TestArea, _sectionNames)
 
         ReDim _settings.GroupNames(_settings.MaxGroup)
         For _fillIndex = 0 To _settings.MaxGroup
@@ -48,9 +48,9 @@ Partial Friend NotInheritable Class ReportBuilder25
         _settings.TypeLabel1 = CStr(_formats(367).ParagraphValues(0))
         _settings.TypeLabel2 = CStr(_formats(368).ParagraphValues(0))
         _selectedSection = SpecParser.ReadFirstValue(1, _formats(1).ParagraphValues(0))
-        _formatFixed = ValueFormatter.FormatLevel(_formats(352).ParagraphValues(0), _showTotals)
-        _formatNumeric = ValueFormatter.FormatLevel(_formats(354).ParagraphValues(0), _showTotals)
-        _rulerName = ValueFormatter.FormatLevel(_formats(437).ParagraphValues(0), _showTotals)
+        _formatFixed = ValueFormatter.GetFormat(_formats(352).ParagraphValues(0), _showTotals)
+        _formatNumeric = ValueFormatter.GetFormat(_formats(354).ParagraphValues(0), _showTotals)
+        _rulerName = ValueFormatter.GetFormat(_formats(437).ParagraphValues(0), _showTotals)
 
         _coefficient = CDbl(_formats(351).ParagraphValues(0))
         ' The stored value is a percentage. Example: 95 becomes 0.95, and criterion types 4 and 7
@@ -306,7 +306,7 @@ Partial Friend NotInheritable Class ReportBuilder25
                 ' cleared and rebuilt from the data, and values are read as text or numeric.
                 If .Type = 1 Then
                     .XVar.Fixed = 2
-                    Call CellWriter.ClearCodes(.XVar)
+                    Call CellWriter.PrepareFactor(.XVar)
                     _valueSettings(_fillIndex).InternalType = FENBEFEN.Enums._InternalType.TextOrNumeric
                 End If
                 _maxLines = CellWriter.CountObservations(.XVar.Var.VarNo, _lineCount)

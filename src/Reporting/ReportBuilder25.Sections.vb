@@ -76,14 +76,14 @@ Partial Friend NotInheritable Class ReportBuilder25
                                                   ReportSettings.Columns(_selectedSection), 0, _cell)
                 Else
 
-                    Call ReportPrinter.Invoke(StringTable.GetString(553675), 0,
+                    Call ReportPrinter.WriteRow(StringTable.GetString(553675), 0,
                                               StringTable.GetString(804620), 0,
                                               StringTable.GetString(568862), 0,
                                               StringTable.GetString(1078352), 0,
                                               StringTable.GetString(1078385), 0,
                                               StringTable.GetString(804509), 0, _cell)
 
-                    Call ReportPrinter.Invoke(StringTable.GetString(808514), 0,
+                    Call ReportPrinter.WriteRow(StringTable.GetString(808514), 0,
                                               ReportSettings.Columns(_selectedSection), 0,
                                               ReportSettings.Columns(_selectedSection), 0,
                                               StringTable.GetString(1078418), 0,
@@ -149,7 +149,7 @@ Partial Friend NotInheritable Class ReportBuilder25
 
                 If _showDeviation = 1 Then
 
-                    Call ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _rowValues(4), _showTotals, _rowValues(5), _showTotals, _rowValues(6), _showTotals, _cell)
+                    Call ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _showTotals, _rowValues(3), _showTotals, _rowValues(4), _showTotals, _rowValues(5), _showTotals, _rowValues(6), _showTotals, _cell)
                     If ReportSettings.PageLayout.CurrentPage = ReportSettings.PageLayout.PageLimit Then
                         ReportSettings.PageLayout.CurrentPage = 1
                         _sectionOpen = 0
@@ -174,25 +174,25 @@ Partial Friend NotInheritable Class ReportBuilder25
 
             If (_sectionIndex Mod 100) = 0 Then ProgressReporter.DoEvents()
 
-            ParameterOptimizer.SredbldXs6elm(1, _sectionIndex, _settings, _matrix, _maxDeviation, _minDeviation)
+            ParameterOptimizer.PredictionParts(1, _sectionIndex, _settings, _matrix, _maxDeviation, _minDeviation)
 
             ' A column index of zero or below means that column is not written.
             If _startIndex > 0 Then
-                CellWriter.AddWeighted(_minDeviation, Math.Abs(_settings.Weights(_sectionIndex)), _startIndex)
+                CellWriter.WriteNumber(_minDeviation, Math.Abs(_settings.RowList(_sectionIndex)), _startIndex)
             End If
 
             If _endIndex > 0 Then
-                CellWriter.AddWeighted(_maxDeviation, Math.Abs(_settings.Weights(_sectionIndex)), _endIndex)
+                CellWriter.WriteNumber(_maxDeviation, Math.Abs(_settings.RowList(_sectionIndex)), _endIndex)
             End If
 
             If _iterationLimit > 0 Then
                 ' Either limit equal to -1.7E+308 leaves the ratio cell blank instead of dividing
                 ' by it.
                 If (_minDeviation = -1.7E+308) Or (_maxDeviation = -1.7E+308) Or (_minDeviation + _maxDeviation = 0) Then
-                    CellWriter.RsetCell("", Math.Abs(_settings.Weights(_sectionIndex)), _iterationLimit)
+                    CellWriter.WriteText("", Math.Abs(_settings.RowList(_sectionIndex)), _iterationLimit)
                 Else
                     ' Ratio is upper over the sum, e.g. lower 2 and upper 6 give 6 / 8 = 0.75.
-                    CellWriter.AddWeighted(_maxDeviation / (_minDeviation + _maxDeviation), Math.Abs(_settings.Weights(_sectionIndex)), _iterationLimit)
+                    CellWriter.WriteNumber(_maxDeviation / (_minDeviation + _maxDeviation), Math.Abs(_settings.RowList(_sectionIndex)), _iterationLimit)
                 End If
             End If
 

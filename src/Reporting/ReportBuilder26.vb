@@ -77,7 +77,7 @@ Partial Friend NotInheritable Class ReportBuilder26
         ' This fills _lineSpacing with the number of selected variables and _sectionStarts with
         ' their positions. If no variable is selected, the loop below does not run, but the
         ' settings report is still written.
-        SpecParser.ParseIndexList(1, _plotSeries(2).ParagraphValues(0), ReportSettings.ActiveSkin, _lineSpacing, _sectionStarts, False, "")
+        SpecParser.ParseIndexList(1, _plotSeries(2).ParagraphValues(0), ReportSettings.SheetColumnCount, _lineSpacing, _sectionStarts, False, "")
 
         'Subtype of T-test
         _statistics.SubType = _plotSeries(3).ParagraphValues(0)
@@ -153,12 +153,12 @@ Partial Friend NotInheritable Class ReportBuilder26
 
 
         'Titles
-        _numberFormat = ValueFormatter.FormatTitle(_plotSeries(21).ParagraphValues(0), _sectionCount)    '25 Char main title
-        _percentFormat = ValueFormatter.FormatTitle(_plotSeries(22).ParagraphValues(0), _sectionCount)    '25 Char x-axis
-        _decimalFormat = ValueFormatter.FormatTitle(_plotSeries(23).ParagraphValues(0), _sectionCount)    '25 Char y-axis
-        _rangeFormat = ValueFormatter.FormatTitle(_plotSeries(24).ParagraphValues(0), _sectionCount)    '25 Char second y-axis
-        _modeFormat = ValueFormatter.FormatTitle(_plotSeries(25).ParagraphValues(0), _sectionCount)    '25 Char x-axis2
-        _percentageFormat = ValueFormatter.FormatTitle(_plotSeries(26).ParagraphValues(0), _sectionCount)    '25 Char z-axis
+        _numberFormat = ValueFormatter.GetFormat(_plotSeries(21).ParagraphValues(0), _sectionCount)    '25 Char main title
+        _percentFormat = ValueFormatter.GetFormat(_plotSeries(22).ParagraphValues(0), _sectionCount)    '25 Char x-axis
+        _decimalFormat = ValueFormatter.GetFormat(_plotSeries(23).ParagraphValues(0), _sectionCount)    '25 Char y-axis
+        _rangeFormat = ValueFormatter.GetFormat(_plotSeries(24).ParagraphValues(0), _sectionCount)    '25 Char second y-axis
+        _modeFormat = ValueFormatter.GetFormat(_plotSeries(25).ParagraphValues(0), _sectionCount)    '25 Char x-axis2
+        _percentageFormat = ValueFormatter.GetFormat(_plotSeries(26).ParagraphValues(0), _sectionCount)    '25 Char z-axis
 
 
         _borderWidth = _plotSeries(30).ParagraphValues(0) ' Ruler above?
@@ -217,7 +217,7 @@ Partial Friend NotInheritable Class ReportBuilder26
                 _reportDocument.TitleRuler = _rulers(0)
                 _reportDocument.PictureSizeFlag = 12
                 _reportDocument.FirstSectionTitle = 1
-                ReportPrinter.ResolveSettings(_plotStyle, StringTable.GetString(727269) & _reportName, 2, 1, 1, _sectionTitles, _distinctCount, _columnLabels, _rulers, _sectionList, _reportDocument)
+                ReportPrinter.WritePictureSection(_plotStyle, StringTable.GetString(727269) & _reportName, 2, 1, 1, _sectionTitles, _distinctCount, _columnLabels, _rulers, _sectionList, _reportDocument)
                 ReportPrinter.ReserveSectionSlots(0, _distinctCount, _sectionList, _columnLabels)
                 ReportPrinter.WriteBlankLine(_reportDocument)
             End If

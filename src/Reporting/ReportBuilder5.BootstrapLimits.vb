@@ -8,7 +8,7 @@ Partial Friend NotInheritable Class ReportBuilder5
 ''' Prints bootstrap confidence limits per coefficient, then per missing response, then a method
 ''' summary and notes. A nonzero BT.Trouble ends it after the first title page.
 ''' </summary>
-Private Sub PrintResultsReport()
+Private Sub WriteBootstrapLimits()
 
     Dim A1() As Double
     Dim TempStr As String
@@ -51,7 +51,7 @@ Private Sub PrintResultsReport()
 
         ' The title page is written before the Trouble check. A failed bootstrap therefore still
         ' gets a title and two message lines, but skips every later section, the notes and
-        ' ResolveSettings.
+        ' WritePictureSection.
         If _linesOnPage = 0 Then
             WriteTitlePage(TempStr)
             If _model.BT.Trouble <> 0 Then
@@ -167,17 +167,17 @@ Private Sub PrintResultsReport()
     _clTypeText = ""
 
     ReportPrinter.WriteBlankLine(_header)
-    ' This resizes _errors to five empty slots, 0 to 4, before the notes and ResolveSettings use
+    ' This resizes _errors to five empty slots, 0 to 4, before the notes and WritePictureSection use
     ' it.
     ReDim _errors(4)
 
     AppendBtNotes()
 
-    ' ResolveSettings runs only when at least one row was recorded.
+    ' WritePictureSection runs only when at least one row was recorded.
     If _lastRow > 0 Then
         _header.PictureSizeFlag = _model.PictureSizeFlag
         _header.FirstSectionTitle = 1
-        ReportPrinter.ResolveSettings(_lastRow, StringTable.GetString(651719), 212, 212, 3, _errors, _sectionCount, _captions, _rulers, _sectionLists, _header)
+        ReportPrinter.WritePictureSection(_lastRow, StringTable.GetString(651719), 212, 212, 3, _errors, _sectionCount, _captions, _rulers, _sectionLists, _header)
     End If
 
 
@@ -244,9 +244,9 @@ Private Sub BuildReport()
 
             ReportPrinter.ApplyTabStops(TitleRuler, _header)
 
-            ReportPrinter.Invoke("", 0, StringTable.GetString(463147), 0, StringTable.GetString(650404), 0, "", 0, StringTable.GetString(863924), 0, _header)
-            ReportPrinter.Invoke(StringTable.GetString(830266), 0, StringTable.GetString(851827), 0, StringTable.GetString(1165916), 0, "", 0, StringTable.GetString(1027440), 0, _header)
-            ReportPrinter.Invoke(StringTable.GetString(340341), 0, StringTable.GetString(817933), 0, StringTable.GetString(1165686), 0, StringTable.GetString(851871), 0, StringTable.GetString(1165929), 0, _header)
+            ReportPrinter.WriteRow("", 0, StringTable.GetString(463147), 0, StringTable.GetString(650404), 0, "", 0, StringTable.GetString(863924), 0, _header)
+            ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(851827), 0, StringTable.GetString(1165916), 0, "", 0, StringTable.GetString(1027440), 0, _header)
+            ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(817933), 0, StringTable.GetString(1165686), 0, StringTable.GetString(851871), 0, StringTable.GetString(1165929), 0, _header)
 
             ReportPrinter.ApplyFormatting(_header, 0, 0)
         End If

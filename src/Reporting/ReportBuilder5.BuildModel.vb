@@ -38,7 +38,7 @@ Namespace Reporting
                 End Select
                 ReDim .Fmt(14), .FmtV(14)
                 For k = 1 To 14
-                    .Fmt(k) = ValueFormatter.FormatLevel(cells(formatCells(k)).Values(0), If(cells(211).Values(0) = 1, 0, 2))
+                    .Fmt(k) = ValueFormatter.GetFormat(cells(formatCells(k)).Values(0), If(cells(211).Values(0) = 1, 0, 2))
                     .FmtV(k) = CInt(Val(cells(formatCells(k)).Values(0)))
                 Next
 
@@ -105,7 +105,7 @@ Namespace Reporting
                 For k = 1 To .NumCXVars
                     .Mdl.Vars(.NumNXVars + k) = CType(.CVars(k).Clone(), Factors.FactorType)
                     .Mdl.Vars(.NumNXVars + k).Fixed = 2
-                    CellWriter.ApplyCategoricalOptions(.Mdl.Vars(.NumNXVars + k))
+                    CellWriter.PrepareFactor(.Mdl.Vars(.NumNXVars + k))
                 Next
                 .Mdl.Vars(.YPos) = CType(.YVars(1).Clone(), Factors.FactorType)
                 .Mdl.Vars(.YPos).Fixed = 1
@@ -173,7 +173,7 @@ Namespace Reporting
                         ElseIf .ErrorSpec = 0 Then
                             RegressionSolver.FitSubModel(_model, _subModel, _panelForm)
                             _subModel.Mdl = CType(.Mdl.Clone(), CategoryModels.MdlModelType)
-                            RegressionSolver.ComputeSubModelStatistics(_model, _subModel)
+                            RegressionSolver.CountSubModelCoefficients(_model, _subModel)
                             RegressionEngine2.SweepAndSolve(_model)
                             RegressionEngine2.ComputeFitStatistics(_model, _panelForm)
                         End If

@@ -4,7 +4,7 @@ Partial Friend NotInheritable Class ReportBuilder5
 #Region " PopulatePanelText "
     Private Sub PopulatePanelText()
 
-        _baseOffset = RegressionSolver.GetBaseOffset(_model.Nax, _model.Mdl.NoInt, _model.i, _model.Mdl.XLab, _model.SkipChars)
+        _baseOffset = RegressionSolver.GetDimension(_model.Nax, _model.Mdl.NoInt, _model.i, _model.Mdl.XLab, _model.SkipChars)
 
         If _model.Rob.Active = 0 Then
             _header.Ptt.Title = StringTable.GetString(1166267)
@@ -54,7 +54,7 @@ Partial Friend NotInheritable Class ReportBuilder5
         If _model.BT.Active <> 0 Then
             _model.BT.N = _model.N
             RowPredictor.RunBootstrap(_model, _panelForm)
-            PrintResultsReport()
+            WriteBootstrapLimits()
         End If
 
         If _dataRows(216).ParagraphValues(0) <> 0 Then WriteModelSummary()
@@ -72,10 +72,10 @@ Partial Friend NotInheritable Class ReportBuilder5
         ' Matrices are prepared once, and only when at least one of the four matrix outputs is
         ' requested.
         If _dataRows(226).ParagraphValues(0) <> 0 Or _dataRows(227).ParagraphValues(0) <> 0 Or _dataRows(228).ParagraphValues(0) <> 0 Or _dataRows(229).ParagraphValues(0) <> 0 Then
-            RegressionSolver.PrepareMatrices(_model)
+            RegressionSolver.ComputeCollinearityEigen(_model)
         End If
 
-        ' FillMatrixPage and BuildSectionTable read _precision, so it must be set before each
+        ' FillMatrixPage and WriteEigenvalueTable read _precision, so it must be set before each
         ' call.
         If _dataRows(226).ParagraphValues(0) <> 0 Then
             _precision = 1
@@ -83,7 +83,7 @@ Partial Friend NotInheritable Class ReportBuilder5
         End If
         If _dataRows(227).ParagraphValues(0) <> 0 Then
             _precision = 1
-            BuildSectionTable()
+            WriteEigenvalueTable()
         End If
         If _dataRows(228).ParagraphValues(0) <> 0 Then
             _precision = 2
@@ -91,7 +91,7 @@ Partial Friend NotInheritable Class ReportBuilder5
         End If
         If _dataRows(229).ParagraphValues(0) <> 0 Then
             _precision = 2
-            BuildSectionTable()
+            WriteEigenvalueTable()
         End If
 
         ' Ruler count 5 is used only when robust fitting is active.
@@ -124,7 +124,7 @@ Partial Friend NotInheritable Class ReportBuilder5
         ' Settings are resolved only if some section has produced a column.
         If _lastColumn > 0 Then
             _header.FirstSectionTitle = 1
-            ReportPrinter.ResolveSettings(_lastColumn, StringTable.GetString(796367), 138, 139, 3, _outputLabels, _sectionCount, _captions, _rulers, _sectionLists, _header)
+            ReportPrinter.WritePictureSection(_lastColumn, StringTable.GetString(796367), 138, 139, 3, _outputLabels, _sectionCount, _captions, _rulers, _sectionLists, _header)
         End If
 
     End Sub

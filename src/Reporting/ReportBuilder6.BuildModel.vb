@@ -66,13 +66,13 @@ Partial Friend NotInheritable Class ReportBuilder6
             _defaultIndex = 2
         End If
         With _regressionModel
-            .FmtCorr = ValueFormatter.FormatLevel(_dataBlocks(250).Values(0), _defaultIndex)
-            .FmtMean = ValueFormatter.FormatLevel(_dataBlocks(249).Values(0), _defaultIndex)
-            .FmtBeta = ValueFormatter.FormatLevel(_dataBlocks(251).Values(0), _defaultIndex)
-            .FmtT = ValueFormatter.FormatLevel(_dataBlocks(252).Values(0), _defaultIndex)
-            .FmtPr = ValueFormatter.FormatLevel(_dataBlocks(253).Values(0), _defaultIndex)
-            .FmtMS = ValueFormatter.FormatLevel(_dataBlocks(254).Values(0), _defaultIndex)
-            .FmtY = ValueFormatter.FormatLevel(_dataBlocks(259).Values(0), _defaultIndex)
+            .FmtCorr = ValueFormatter.GetFormat(_dataBlocks(250).Values(0), _defaultIndex)
+            .FmtMean = ValueFormatter.GetFormat(_dataBlocks(249).Values(0), _defaultIndex)
+            .FmtBeta = ValueFormatter.GetFormat(_dataBlocks(251).Values(0), _defaultIndex)
+            .FmtT = ValueFormatter.GetFormat(_dataBlocks(252).Values(0), _defaultIndex)
+            .FmtPr = ValueFormatter.GetFormat(_dataBlocks(253).Values(0), _defaultIndex)
+            .FmtMS = ValueFormatter.GetFormat(_dataBlocks(254).Values(0), _defaultIndex)
+            .FmtY = ValueFormatter.GetFormat(_dataBlocks(259).Values(0), _defaultIndex)
         End With
 
         'Robust Estimation Options
@@ -245,7 +245,7 @@ Partial Friend NotInheritable Class ReportBuilder6
         _rowHeight = _regressionModel.Mdl.NumXVars + 1
         'Make categorical SATGen option global
         For _termIndex = 1 To _regressionModel.NumCXVars
-            CellWriter.ApplyCategoricalOptions(_regressionModel.Mdl.Vars(_regressionModel.NumNXVars + _termIndex))
+            CellWriter.PrepareFactor(_regressionModel.Mdl.Vars(_regressionModel.NumNXVars + _termIndex))
         Next _termIndex
 
         ReDim _regressionModel.Mdl.VLab(_regressionModel.NumVars)
@@ -372,7 +372,7 @@ Partial Friend NotInheritable Class ReportBuilder6
                         With _mrSubModel
                             .Mdl = CType(_regressionModel.Mdl.Clone(), CategoryModels.MdlModelType)
                         End With
-                        RegressionSolver.ComputeSubModelStatistics(_regressionModel, _mrSubModel)
+                        RegressionSolver.CountSubModelCoefficients(_regressionModel, _mrSubModel)
                         RegressionEngine2.SweepAndSolve(_regressionModel)
 
                         RegressionEngine2.ComputeFitStatistics(_regressionModel, _panel)

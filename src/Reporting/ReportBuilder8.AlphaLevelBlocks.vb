@@ -27,7 +27,7 @@ Partial Friend NotInheritable Class ReportBuilder8
       Call StartNewPage()
 
       ' A bootstrap problem prints only the two messages and leaves, so the method summary, notes,
-      ' coefficient blocks and ResolveSettings are all skipped.
+      ' coefficient blocks and WritePictureSection are all skipped.
       If _regression.BT.Trouble <> 0 Then
          ReportPrinter.WriteCells(StringTable.GetString(928400), 0, _document)
          ReportPrinter.WriteCells(StringTable.GetString(928523), 0, _document)
@@ -136,7 +136,7 @@ Partial Friend NotInheritable Class ReportBuilder8
       If _iterationCount > 0 Then
          _document.PictureSizeFlag = _regression.PictureSizeFlag
          _document.FirstSectionTitle = 1
-         Call ReportPrinter.ResolveSettings(_iterationCount, StringTable.GetString(858604), 58, 58, 21, _captions, _sectionCount, _labelsText, _rulers, _sectionLists, _document)
+         Call ReportPrinter.WritePictureSection(_iterationCount, StringTable.GetString(858604), 58, 58, 21, _captions, _sectionCount, _labelsText, _rulers, _sectionLists, _document)
       End If
    End Sub
 
@@ -157,7 +157,7 @@ Partial Friend NotInheritable Class ReportBuilder8
       Call ReportPrinter.WriteBlankLine(_document)
       Call ReportPrinter.ApplyTabStops(_rulers(15), _document)
       Call ReportPrinter.WriteCells(StringTable.GetString(929116), 0, StringTable.GetString(929187), 0, StringTable.GetString(929212), 0, StringTable.GetString(929305), 0, _document)
-      Call ReportPrinter.Invoke(StringTable.GetString(796405), 0, StringTable.GetString(811864), 0, StringTable.GetString(929338), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _document)
+      Call ReportPrinter.WriteRow(StringTable.GetString(796405), 0, StringTable.GetString(811864), 0, StringTable.GetString(929338), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _document)
       Call ReportPrinter.ApplyFormatting(_document, 0, 0)
    End Sub
 #End Region

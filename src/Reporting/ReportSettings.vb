@@ -306,7 +306,6 @@ Module ReportSettings
     End Property
 
     Public ReadOnly ProgramDirectory As String = Application.StartupPath
-    Public ReadOnly partialPath As String = ProgramDirectory
     Public ReadOnly DocumentsDirectory As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
 
     ''' <summary>The user's folder for the program's files (templates, data, outputs).</summary>
@@ -323,7 +322,6 @@ Module ReportSettings
     Public ReadOnly TempDir As String = TempFolder
     Public ReadOnly TempDirectory As String = TempFolder
     Public ReadOnly OutputPath As String = TempFolder
-    Public ReadOnly dropboxLocation As String = TempFolder
     Public ReadOnly TempExtension As String = ".tmp"
 
 #End Region
@@ -463,12 +461,6 @@ Module ReportSettings
     ''' <summary>The output gallery, which keeps the saved outputs.</summary>
     Public PrimaryOutputFrm As OutputFrm
 
-    Public ReadOnly Property RegForm As OutputFrm
-        Get
-            Return PrimaryOutputFrm
-        End Get
-    End Property
-
     Public ReadOnly Property OutputHost As OutputFrm
         Get
             Return PrimaryOutputFrm
@@ -571,16 +563,10 @@ Module ReportSettings
     Public SortOrder() As Integer = New Integer(0) {}
 
     ''' <summary>The number of columns of the data sheet.</summary>
-    Public ActiveSkin As Integer = 256
-
-    Public ReadOnly Property DefaultWidth As Integer
-        Get
-            Return ActiveSkin
-        End Get
-    End Property
+    Public SheetColumnCount As Integer = 256
 
     ''' <summary>The number of rows of the data sheet.</summary>
-    Public ActiveTheme As Integer
+    Public SheetRowCount As Integer
 
     Public Options As SelectionOptions
     Public FixedTextFileFormat As String
@@ -633,12 +619,6 @@ Module ReportSettings
     End Property
 
     Public ReadOnly Property NumberFormats As String()
-        Get
-            Return FormatStrings
-        End Get
-    End Property
-
-    Public ReadOnly Property Format6 As String()
         Get
             Return FormatStrings
         End Get
@@ -707,41 +687,6 @@ Module ReportSettings
     Public ShowFileName As Integer
     Public ShowStatement As Integer
 
-    Public Property Pas As Integer
-        Get
-            Return ShowFileName
-        End Get
-        Set(ByVal value As Integer)
-            ShowFileName = value
-        End Set
-    End Property
-
-    Public Property Fyta As Integer
-        Get
-            Return ShowFileName
-        End Get
-        Set(ByVal value As Integer)
-            ShowFileName = value
-        End Set
-    End Property
-
-    Public Property LMC As Integer
-        Get
-            Return ShowStatement
-        End Get
-        Set(ByVal value As Integer)
-            ShowStatement = value
-        End Set
-    End Property
-
-    Public Property Fyte As Integer
-        Get
-            Return ShowStatement
-        End Get
-        Set(ByVal value As Integer)
-            ShowStatement = value
-        End Set
-    End Property
     Public ShowTitles As Integer = 1
     Public ShowTitle As Boolean = True
     Public PrintTitle As Integer = 1

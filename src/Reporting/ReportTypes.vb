@@ -85,8 +85,8 @@ Partial Module ReportTypes
     ''' One control of a procedure's settings panel, as read from the layout file by
     ''' ButtonMetrics and edited on the panel. Values holds the control's current value(s), indexes 0
     ''' to ValueCount; they are Variants, text or numbers as the control gives them. The analyses read
-    ''' the same values under many names (ParagraphValues, ThisPart, Opts, ...), so each of those names
-    ''' returns Values itself; likewise ResidualRecord returns Defaults and ControlTypes returns Kinds.
+    ''' the same values under several names (ParagraphValues, OptionVal, Opts, ...), so each of those names
+    ''' returns Values itself; likewise ControlTypes returns Kinds.
     ''' </summary>
     Public Structure CellRecord
         Public ActionCount As Integer
@@ -212,46 +212,6 @@ Partial Module ReportTypes
                 Return Values
             End Get
         End Property
-        Public ReadOnly Property C As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property CachedSelection As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property Channel As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property cl As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property Cmd As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property Col As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property ColAssign As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property ColData As Object()
-            Get
-                Return Values
-            End Get
-        End Property
         Public ReadOnly Property ControlTypes As Integer()
             Get
                 Return Kinds
@@ -262,52 +222,12 @@ Partial Module ReportTypes
                 Return Values
             End Get
         End Property
-        Public ReadOnly Property DataA As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property EditInteractive As Object()
-            Get
-                Return Values
-            End Get
-        End Property
         Public ReadOnly Property Entries As Object()
             Get
                 Return Values
             End Get
         End Property
-        Public ReadOnly Property EV As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property Flags As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property GraphInfo As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property Head As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property iArray As Object()
-            Get
-                Return Values
-            End Get
-        End Property
         Public ReadOnly Property InitValues As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property ItemResult As Object()
             Get
                 Return Values
             End Get
@@ -322,32 +242,12 @@ Partial Module ReportTypes
                 Return Values
             End Get
         End Property
-        Public ReadOnly Property Mat As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property Matrix As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property Op As Object()
-            Get
-                Return Values
-            End Get
-        End Property
         Public ReadOnly Property OptionVal As Object()
             Get
                 Return Values
             End Get
         End Property
         Public ReadOnly Property Opts As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property Pan As Object()
             Get
                 Return Values
             End Get
@@ -367,47 +267,7 @@ Partial Module ReportTypes
                 Return Values
             End Get
         End Property
-        Public ReadOnly Property PlotArguments As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property QCListsData As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property ResidualRecord As Object()
-            Get
-                Return Defaults
-            End Get
-        End Property
-        Public ReadOnly Property ResultOptions As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property SparedParms As Object()
-            Get
-                Return Values
-            End Get
-        End Property
         Public ReadOnly Property stvalue As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property ThisPart As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property Tx As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property Txt As Object()
             Get
                 Return Values
             End Get
@@ -432,22 +292,7 @@ Partial Module ReportTypes
                 Return Values
             End Get
         End Property
-        Public ReadOnly Property VarTransform As Object()
-            Get
-                Return Values
-            End Get
-        End Property
         Public ReadOnly Property VarValue As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property Vector As Object()
-            Get
-                Return Values
-            End Get
-        End Property
-        Public ReadOnly Property VRow As Object()
             Get
                 Return Values
             End Get
@@ -491,8 +336,8 @@ Partial Module ReportTypes
             End Get
         End Property
         ' The panel builds its controls from the fields the layout line sets (ButtonMetrics.DispatchRecord):
-        ' the type, the tab, the top, the left edge and label width, the height, the width, the caption
-        ' and the place in the tab.
+        ' the type, the tab, the top, the left edge and label width, the height, the width and the place
+        ' in the tab.
         Public ReadOnly Property ControlType As Integer
             Get
                 Return TypeCode
@@ -544,19 +389,9 @@ Partial Module ReportTypes
                 Return PosX
             End Get
         End Property
-        Public ReadOnly Property ParentCopy As String
-            Get
-                Return Caption
-            End Get
-        End Property
         ' The panel lays a tab out again (PanelFrm.ArrangeControls) and marks the tab of a field that is
-        ' hidden or shown (SeriesBuilder) under these names: the type, the tab, the top, the place in
-        ' the tab, the state (-1 hidden), the caption and the size the layout measured the field with.
-        Public ReadOnly Property VarID As Integer
-            Get
-                Return TypeCode
-            End Get
-        End Property
+        ' hidden or shown (SeriesBuilder) under these names: the tab, the top, the place in the tab and
+        ' the size the layout measured the field with.
         Public ReadOnly Property PanelNum As Integer
             Get
                 Return Rows
@@ -577,17 +412,7 @@ Partial Module ReportTypes
                 Return Index
             End Get
         End Property
-        Public ReadOnly Property VarIndex As Integer
-            Get
-                Return State
-            End Get
-        End Property
-        Public ReadOnly Property VarHint As String
-            Get
-                Return Caption
-            End Get
-        End Property
-        Public ReadOnly Property CallingVariableName As Integer
+        Public ReadOnly Property MeasuredSize As Integer
             Get
                 Return Decimals
             End Get
@@ -673,7 +498,7 @@ Partial Module ReportTypes
     End Structure
 
     ''' <summary>
-    ''' Number formats of the appraisal ratio report, each built by IncludeGroupStatistics from a
+    ''' Number formats of the appraisal ratio report, each built by GetFormat from a
     ''' decimals setting.
     ''' </summary>
     Public Structure DecimalFormatTypeAppraisalRatios
@@ -690,7 +515,7 @@ Partial Module ReportTypes
         ''' <summary>
         ''' Same as DecimalFormatType.GetFormat; callers pass 0 as the second argument.
         ''' </summary>
-        Public Function IncludeGroupStatistics(ByVal setting As String, ByVal decimalPlaces As Integer) As String
+        Public Function GetFormat(ByVal setting As String, ByVal decimalPlaces As Integer) As String
             Return NumberFormatFor(setting)
         End Function
     End Structure
@@ -921,11 +746,6 @@ Partial Module ReportTypes
                 Return Labels
             End Get
         End Property
-        Public ReadOnly Property ElementVar As Object()
-            Get
-                Return Labels
-            End Get
-        End Property
         Public ReadOnly Property GroupValue As Object()
             Get
                 Return Labels
@@ -959,21 +779,6 @@ Partial Module ReportTypes
         Public ReadOnly Property VarName As Object()
             Get
                 Return Labels
-            End Get
-        End Property
-        Public ReadOnly Property GroupCount As Integer()
-            Get
-                Return VNum
-            End Get
-        End Property
-        Public ReadOnly Property LevelCodes As Integer()
-            Get
-                Return VNum
-            End Get
-        End Property
-        Public ReadOnly Property LevelIndex As Integer()
-            Get
-                Return VNum
             End Get
         End Property
     End Structure

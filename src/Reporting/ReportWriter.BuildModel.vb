@@ -23,7 +23,7 @@ Partial Friend NotInheritable Class ReportWriter
         ' the error and resumes at Closing, so the page display is still refreshed.
         On Error GoTo ErrorHandler
 
-        ValueTools.GetDesignInformation(PNum, _columnHeaders)
+        ValueTools.LoadLabels(PNum, _columnHeaders)
         MathHelper.ReadNumber(_dataColumns(13).ParagraphValues(0), _model.Scaling, _plotHeight)
         _model.ModelType.Intercept = CInt(NewLateBinding.LateGet(Nothing, GetType(System.Math), StringTable.GetString(180515), New Object() {_dataColumns(6).ParagraphValues(0) - 1}, Nothing, Nothing, Nothing))
         ' NoInt is the complement of Intercept: Intercept 1 gives NoInt 0, and Intercept 0 gives
@@ -78,7 +78,7 @@ Partial Friend NotInheritable Class ReportWriter
                         _formatStrings(ActiveIndex) = StringTable.GetString(949498)
                     End If
                 Case Else
-                    _formatStrings(ActiveIndex) = IndexHelper.GetVariableName(_replicateCount - 1, 20, True)
+                    _formatStrings(ActiveIndex) = IndexHelper.GetDecimalFormat(_replicateCount - 1, 20, True)
             End Select
         Next
 
@@ -213,9 +213,9 @@ Partial Friend NotInheritable Class ReportWriter
         End If
 
         ' Extract indicator variables
-        CellWriter.SetIndicators(_model.ModelType.Vars(_model.Attempts))
+        CellWriter.PrepareFactor(_model.ModelType.Vars(_model.Attempts))
         For ActiveIndex = 1 To _model.Rows
-            CellWriter.SetIndicators(_model.ModelType.Vars(_model.Rounds + ActiveIndex))
+            CellWriter.PrepareFactor(_model.ModelType.Vars(_model.Rounds + ActiveIndex))
         Next
 
         ReDim _model.ModelType.VLab(_model.Outcomes)
@@ -294,9 +294,9 @@ Partial Friend NotInheritable Class ReportWriter
         ProgressReporter.DoEvents()
 
         NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(852774))
-        ' FitModel and RunStepwiseSearch report failure by leaving text in _model.Model, the same
+        ' ReadData and RunStepwiseSearch report failure by leaving text in _model.Model, the same
         ' field used for the messages above.
-        FitModel()
+        ReadData()
         If Len(_model.Model) > 0 Then
             GoTo ShowMessage
         End If
@@ -392,7 +392,7 @@ Partial Friend NotInheritable Class ReportWriter
 
         If _labelCount > 0 Then
             Header.FirstSectionTitle = 1
-            ReportPrinter.ResolveSettings(_labelCount, _columnHeaders(13), 13, 13, 3, _columnLabels, _sectionCount, _columnHeaders, _rulers, _sections, Header)
+            ReportPrinter.WritePictureSection(_labelCount, _columnHeaders(13), 13, 13, 3, _columnLabels, _sectionCount, _columnHeaders, _rulers, _sections, Header)
         End If
 
         ReportPrinter.ReserveSectionSlots(_colorIndex, _sectionCount, _sections, _columnHeaders)

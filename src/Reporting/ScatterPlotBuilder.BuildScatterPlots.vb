@@ -32,7 +32,7 @@ Namespace Reporting
             For G = 1 To 2
                 InSparr.Formtype = FENBEFEN.Enums._FormType.ScatPlotFrm1
                 InSparr.VariableLabels = _variableLabels
-                InSparr.EditInteractive = CInt(GridCells(44).Pan(0))
+                InSparr.EditInteractive = CInt(GridCells(44).Values(0))
                 InSparr.Overlay = 0 ''<<<<<<<<<<<<<<<<<<<<<< no overlay
                 InSparr.NumGroups = GroupCnt(G)
                 ' Each point is its own group, so GroupName is filled from index 1 up to GC.
@@ -101,12 +101,12 @@ Namespace Reporting
                 ' A group with no points writes no panel.
                 If Median > 0 Then
                     InSparr.NumRows = CInt(Median)
-                    PlotWriter2.WritePlot(InSparr, APLT, _sectionCount, _sectionTitles, GridCells(43).Pan(0), ActivePanel)
+                    PlotWriter2.WritePlot(InSparr, APLT, _sectionCount, _sectionTitles, GridCells(43).Values(0), ActivePanel)
                 End If
             Next
             If _sectionCount > 0 Then
                 HeData.FirstSectionTitle = 1
-                ReportPrinter.ResolveSettings(_sectionCount, StringTable.GetString(859894), 22, 22, 9, _sectionTitles, SectionCount, RowNames, _rulers, _sectionLists, HeData)
+                ReportPrinter.WritePictureSection(_sectionCount, StringTable.GetString(859894), 22, 22, 9, _sectionTitles, SectionCount, RowNames, _rulers, _sectionLists, HeData)
             End If
             ' The explanatory table needs data in both columns and a nonzero Chi.
             If _columns(1).Measure.N > 0 And _columns(2).Measure.N > 0 And Chi <> 0 Then

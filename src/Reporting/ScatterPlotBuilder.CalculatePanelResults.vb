@@ -23,7 +23,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         ' cursor, reports the error and continues at CLEAN_UP, so the page display is still
         ' refreshed.
         On Error GoTo TRAP_ERROR
-        ValueTools.CheckVariables(Mode, RowNames)
+        ValueTools.LoadLabels(Mode, RowNames)
 
         ' The results are created here before the tests fill them in further down.
         HypothesisTests.CreateMannWhitneyResult(MannWhitneyPrimary)
@@ -78,13 +78,13 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
             Offset2 = 2
         End If
 
-        FileName = ValueFormatter.GetOptionText(GridCells(19).ParagraphValues(0), Offset2)
+        FileName = ValueFormatter.GetFormat(GridCells(19).ParagraphValues(0), Offset2)
 
-        VariableName = ValueFormatter.GetOptionText(GridCells(20).ParagraphValues(0), Offset2)
+        VariableName = ValueFormatter.GetFormat(GridCells(20).ParagraphValues(0), Offset2)
 
-        FirstLabel = ValueFormatter.GetOptionText(GridCells(21).ParagraphValues(0), Offset2)
+        FirstLabel = ValueFormatter.GetFormat(GridCells(21).ParagraphValues(0), Offset2)
 
-        GroupName = ValueFormatter.GetOptionText(GridCells(22).ParagraphValues(0), Offset2)
+        GroupName = ValueFormatter.GetFormat(GridCells(22).ParagraphValues(0), Offset2)
 
         If IsNumeric(GridCells(6).ParagraphValues(0)) Then
             Tolerance = MathHelper.ReadDouble(GridCells(6).ParagraphValues(0))
@@ -211,7 +211,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         ' nonzero.
         If Mode = 417 Then
             If ColumnWidth <> 0 Then WriteEquivalenceLimits()
-            If RowHeight <> 0 Then ApplyTableLayout()
+            If RowHeight <> 0 Then WriteEquivalenceSection()
             If LeftMargin <> 0 Then WriteEquivalenceTStatistics()
             If TopMargin <> 0 Then WriteEquivalenceProbabilities()
             If TitleOffset <> 0 Then

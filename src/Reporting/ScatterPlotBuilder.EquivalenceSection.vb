@@ -6,7 +6,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
     ''' interval), then, when enabled, one explanatory table per row. Index 0 of _cellValues and
     ''' Categories is never filled; cells and text use index 1 onward.
     ''' </summary>
-    Private Sub ApplyTableLayout()
+    Private Sub WriteEquivalenceSection()
         HeData.FirstSectionTitle = 1
         ReportSettings.PageLayout.TitleIndent = If(Chi <> 0, 25, 8)
         HeData.TitleRuler = _rulers(1)
@@ -21,16 +21,16 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
 
         ReportPrinter.WriteBlankLine(HeData)
 
-        ReportPrinter.Invoke("", 0, StringTable.GetString(84070), 0, _
+        ReportPrinter.WriteRow("", 0, StringTable.GetString(84070), 0, _
             StringTable.GetString(416322) & OutputPath, 0, _
             StringTable.GetString(416393) & OutputPath, 0, _
             StringTable.GetString(84133), 0, StringTable.GetString(962683), 0, HeData)
 
-        ReportPrinter.Invoke("", 0, StringTable.GetString(962660), 0, _
+        ReportPrinter.WriteRow("", 0, StringTable.GetString(962660), 0, _
             StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, _
             StringTable.GetString(962660), 0, StringTable.GetString(962660), 0, HeData)
 
-        ReportPrinter.Invoke(StringTable.GetString(869722), 0, StringTable.GetString(823061), 0, _
+        ReportPrinter.WriteRow(StringTable.GetString(869722), 0, StringTable.GetString(823061), 0, _
             StringTable.GetString(823061), 0, StringTable.GetString(823061), 0, _
             StringTable.GetString(823061), 0, _defaultLabel, 0, HeData)
 
@@ -68,7 +68,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
             TieCount = 0
         End If
 
-        ReportPrinter.Invoke(_cellValues(1), 0, _cellValues(2), 0, _cellValues(3), 0, _
+        ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), 0, _cellValues(3), 0, _
             _cellValues(4), Offset2, _cellValues(5), Offset2, _cellValues(6), Offset2, HeData)
 
         ' The array is reused without reallocation, so all six cells are overwritten here.
@@ -94,7 +94,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
             IterationCount = 0
         End If
 
-        ReportPrinter.Invoke(_cellValues(1), 0, _cellValues(2), 0, _cellValues(3), 0, _
+        ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), 0, _cellValues(3), 0, _
             _cellValues(4), Offset2, _cellValues(5), Offset2, _cellValues(6), Offset2, HeData)
 
         ' Example: 12 subjects in each column gives (1/12 + 1/12) / 4 = 1/24.
@@ -113,7 +113,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
 
         InterquartileRange = (_columns(2).Values(1).CrossSum + _columns(1).Values(1).CrossSum) / Threshold
 
-        Zeta = NormalDistribution.Difference(1 - _currentValue, Threshold)
+        Zeta = NormalDistribution.TQuantile(1 - _currentValue, Threshold)
 
         Xi = Alpha / Math.Sqrt(Omega * Quantile2)
 
@@ -168,7 +168,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
             End If
         End If
 
-        ReportPrinter.Invoke(_cellValues(1), 0, _cellValues(2), 0, _cellValues(3), 0, _
+        ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), 0, _cellValues(3), 0, _
             _cellValues(4), Offset2, _cellValues(5), Offset2, _cellValues(6), Offset2, HeData)
 
         ' The explanatory tables appear only when both ColumnMeasure counts are positive and Chi

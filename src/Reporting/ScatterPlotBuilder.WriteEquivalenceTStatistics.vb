@@ -40,15 +40,15 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
 		Eta = (Theta - _centerX - ZScore) / SecondSample.ScaleStep
 		Lambda = (Theta - _centerX - Sigma) / SecondSample.ScaleStep
 
-		_leftEdge = NormalDistribution.Scale(-Eta, SecondSample.Threshold)
-		_rightEdge = NormalDistribution.Scale(Lambda, SecondSample.Threshold)
+		_leftEdge = NormalDistribution.TCdf(-Eta, SecondSample.Threshold)
+		_rightEdge = NormalDistribution.TCdf(Lambda, SecondSample.Threshold)
 
 		' The reported probability is the larger of the two one-sided probabilities.
 		Slope = System.Math.Max(_leftEdge, _rightEdge)
 
-		Epsilon = System.Math.Abs(NormalDistribution.Difference(_currentValue, SecondSample.Threshold))
+		Epsilon = System.Math.Abs(NormalDistribution.TQuantile(_currentValue, SecondSample.Threshold))
 
-		' Index 0 is never filled. The cell numbers do not match printed column order. The Invoke
+		' Index 0 is never filled. The cell numbers do not match printed column order. The WriteRow
 		' call below decides the order.
 		ReDim _cellValues(8)
 		_cellValues(1) = ValueFormatter.FormatValue(ZScore, FileName) & StringTable.GetString(966088) & _columns(2).Label & StringTable.GetString(973951) & _columns(1).Label & StringTable.GetString(966081) & ValueFormatter.FormatValue(Sigma, FileName)

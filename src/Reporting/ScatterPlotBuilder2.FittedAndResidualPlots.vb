@@ -13,10 +13,10 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
         PendingCount = 189
         ' Number of evenly spaced points used to draw the fitted line; it must be at least 2 for
         ' the step computed below.
-        Iterations = CInt(Plots(38).ItemResult(0))
+        Iterations = CInt(Plots(38).Values(0))
         d.Formtype = FENBEFEN.Enums._FormType.ScatPlotFrm1
         d.VariableLabels = LeftPad
-        d.EditInteractive = Plots(PendingCount).ItemResult(0)
+        d.EditInteractive = Plots(PendingCount).Values(0)
         d.Overlay = 0
         d.NumGroups = 5
         ' Groups are 1-based, so index 0 stays empty. Groups 1 to 4 hold data points and group 5
@@ -90,9 +90,9 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
         LinePlotParams.XMax = -1.7E+308
         LinePlotParams.XMin = 1.7E+308
         For _pointIndex = 1 To EndRow
-            ' Rows with a negative SubjectFlag, or a prediction at or below -1.7E+308, are left
+            ' Rows with a negative CensorStatus, or a prediction at or below -1.7E+308, are left
             ' out.
-            If Entries(_pointIndex).SubjectFlag >= 0 And Predictions(_pointIndex) > -1.7E+308 Then
+            If Entries(_pointIndex).CensorStatus >= 0 And Predictions(_pointIndex) > -1.7E+308 Then
 
                 SeriesIndex = SeriesIndex + 1
 
@@ -100,8 +100,8 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
                     .Text = _pointIndex.ToString
                     .W = 1
                     .F = Entries(_pointIndex).Freq
-                    ' SubjectFlag 0 maps to group 1.
-                    .Group = Entries(_pointIndex).SubjectFlag + 1
+                    ' CensorStatus 0 maps to group 1.
+                    .Group = Entries(_pointIndex).CensorStatus + 1
                     .X = Matrix(SampleSize + 1, _pointIndex)
                     If .X < LinePlotParams.XMin Then LinePlotParams.XMin = .X
                     If .X > LinePlotParams.XMax Then LinePlotParams.XMax = .X
@@ -161,7 +161,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
             ' NumRows is cut to the rows actually filled, so skipped data rows and unused slots
             ' are not plotted.
             d.NumRows = SeriesIndex
-            Call PlotWriter2.WritePlot(d, e, StartColumn, GroupNames, Plots(Counter).ItemResult(0), _panel)
+            Call PlotWriter2.WritePlot(d, e, StartColumn, GroupNames, Plots(Counter).Values(0), _panel)
         End If
     End Sub
 
@@ -221,7 +221,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
         d.OutMsg = StringTable.GetString(1337042) & d.Labels.X
 
         d.VariableLabels = LeftPad
-        d.EditInteractive = Plots(PendingCount).ItemResult(0)
+        d.EditInteractive = Plots(PendingCount).Values(0)
         d.PlotSubType = Plots(Counter).ItemSubType
         d.ShowRadiusPct = Plots(Counter).ShowRadiusPct
         d.ShowAlpha = Plots(Counter).ShowAlpha
@@ -235,12 +235,12 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
             LinePlotParams.XMax = -1.7E+308
             LinePlotParams.XMin = 1.7E+308
             For _pointIndex = 1 To EndRow
-                If Entries(_pointIndex).SubjectFlag >= 0 And Predictions(_pointIndex) > -1.7E+308 Then
+                If Entries(_pointIndex).CensorStatus >= 0 And Predictions(_pointIndex) > -1.7E+308 Then
                     SeriesIndex = SeriesIndex + 1
                     e(SeriesIndex).Text = _pointIndex.ToString
                     e(SeriesIndex).W = 1
                     e(SeriesIndex).F = Entries(_pointIndex).Freq
-                    e(SeriesIndex).Group = Entries(_pointIndex).SubjectFlag + 1
+                    e(SeriesIndex).Group = Entries(_pointIndex).CensorStatus + 1
                     e(SeriesIndex).X = Matrix(SampleSize + 1, _pointIndex)
                     If e(SeriesIndex).X < LinePlotParams.XMin Then LinePlotParams.XMin = e(SeriesIndex).X
                     If e(SeriesIndex).X > LinePlotParams.XMax Then LinePlotParams.XMax = e(SeriesIndex).X
@@ -267,7 +267,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
 
         If SeriesIndex > 0 Then
             d.NumRows = SeriesIndex
-            Call PlotWriter2.WritePlot(d, e, StartColumn, GroupNames, Plots(Counter).ItemResult(0), _panel)
+            Call PlotWriter2.WritePlot(d, e, StartColumn, GroupNames, Plots(Counter).Values(0), _panel)
         End If
     End Sub
 End Class

@@ -19,8 +19,8 @@ Namespace Reporting
             Dim plotIndex As Integer = 0
             Call FitArrayHelper.ResetPlots(plotIndex, ScatterPlots)
 
-            ReDim CellValues(ReportSettings.ActiveSkin)
-            ReDim ValueTypes(ReportSettings.ActiveSkin)
+            ReDim CellValues(ReportSettings.SheetColumnCount)
+            ReDim ValueTypes(ReportSettings.SheetColumnCount)
 
             ReDim BetaItems(3)
             ReDim LabelTexts(1)
@@ -40,7 +40,7 @@ Namespace Reporting
 
             ' Errors raised before this line are not caught by lErrorHandler.
             On Error GoTo lErrorHandler
-            Call ValueTools.CheckVariableCount(status, RowHeadings)
+            Call ValueTools.LoadLabels(status, RowHeadings)
 
             ReDim ChartDataSource.C_Strings(ChartDataSource.NumGroups)
             ' The group labels come from items 386 to 400, one for each group index 0 to 14.
@@ -56,9 +56,9 @@ Namespace Reporting
             ChartDataSource.VarToAdd = ItemTypes(368).Values(0)
 
             CurrentSectionIndex = SpecParser.ReadFirstValue(1, ItemTypes(1).Values(0))
-            ValueFormat = ValueFormatter.FormatLevel(ItemTypes(352).Values(0), PaddingWidth)
+            ValueFormat = ValueFormatter.GetFormat(ItemTypes(352).Values(0), PaddingWidth)
 
-            NumberFormat = ValueFormatter.FormatLevel(ItemTypes(354).Values(0), PaddingWidth)
+            NumberFormat = ValueFormatter.GetFormat(ItemTypes(354).Values(0), PaddingWidth)
 
             TrendValue = ItemTypes(351).Values(0)
 
@@ -293,7 +293,7 @@ Namespace Reporting
                     ' are read as text or numeric.
                     If .Type = 1 Then
                         .XVar.Fixed = 2
-                        Call CellWriter.LoadCategories(.XVar)
+                        Call CellWriter.PrepareFactor(.XVar)
                         ValueTypes(LoopIndex).InternalType = FENBEFEN.Enums._InternalType.TextOrNumeric
                     End If
                     ' NumColsAlphas becomes the largest observation count over all entries. It
@@ -470,7 +470,7 @@ Namespace Reporting
             ' A non-empty ErrorIndex after fitting stops the report before any prediction.
             Call ParameterOptimizer.FitParameters(ChartDataSource, Panel, ValueMatrix, ColumnValues, ColumnNames, RowLabelA)
 
-            If Len(ChartDataSource.ErrorIndex) > 0 Then GoTo lEnd
+            If Len(ChartDataSource.ErrorMessage) > 0 Then GoTo lEnd
             ' CovType 0 takes the final value straight from ColumnValues. Every other type runs
             ' the annealing search.
             If ChartDataSource.CovType > 0 Then

@@ -77,14 +77,14 @@ Partial Friend NotInheritable Class ScatterReportBuilder
                                                   ReportSettings.Columns(CurrentSectionIndex), 0, HeadingSection)
                 Else
 
-                    Call ReportPrinter.Invoke(StringTable.GetString(553675), 0,
+                    Call ReportPrinter.WriteRow(StringTable.GetString(553675), 0,
                                               StringTable.GetString(804620), 0,
                                               StringTable.GetString(568862), 0,
                                               StringTable.GetString(1078352), 0,
                                               StringTable.GetString(1078385), 0,
                                               StringTable.GetString(804509), 0, HeadingSection)
 
-                    Call ReportPrinter.Invoke(StringTable.GetString(808514), 0,
+                    Call ReportPrinter.WriteRow(StringTable.GetString(808514), 0,
                                               ReportSettings.Columns(CurrentSectionIndex), 0,
                                               ReportSettings.Columns(CurrentSectionIndex), 0,
                                               StringTable.GetString(1078418), 0,
@@ -150,7 +150,7 @@ Partial Friend NotInheritable Class ScatterReportBuilder
 
                 If PointVisible = 1 Then
 
-                    Call ReportPrinter.Invoke(RowBuffer(1), 0, RowBuffer(2), PaddingWidth, RowBuffer(3), PaddingWidth, RowBuffer(4), PaddingWidth, RowBuffer(5), PaddingWidth, RowBuffer(6), PaddingWidth, HeadingSection)
+                    Call ReportPrinter.WriteRow(RowBuffer(1), 0, RowBuffer(2), PaddingWidth, RowBuffer(3), PaddingWidth, RowBuffer(4), PaddingWidth, RowBuffer(5), PaddingWidth, RowBuffer(6), PaddingWidth, HeadingSection)
                     If ReportSettings.PageLayout.CurrentPage = ReportSettings.PageLayout.PageLimit Then
                         ReportSettings.PageLayout.CurrentPage = 1
                         RulerPending = 0
@@ -200,9 +200,9 @@ Partial Friend NotInheritable Class ScatterReportBuilder
 
         Call ReportPrinter.WriteCells(StringTable.GetString(584088), 0, ReportSettings.Columns(CurrentSectionIndex) & StringTable.GetString(231553) & ChartDataSource.VariableName, 0, HeadingSection)
 
-        Call ReportPrinter.WriteCells(StringTable.GetString(1078469), 0, ChartDataSource.LabelText & StringTable.GetString(49370) & ChartDataSource.UnitText & StringTable.GetString(36888), 0, HeadingSection)
+        Call ReportPrinter.WriteCells(StringTable.GetString(1078469), 0, ChartDataSource.LabelText & StringTable.GetString(49370) & ChartDataSource.CriterionShort & StringTable.GetString(36888), 0, HeadingSection)
 
-        Call ReportPrinter.WriteCells(StringTable.GetString(1078504) & ChartDataSource.UnitText, 0, ValueFormatter.FormatValue(ChartDataSource.ScaleValue, ValueFormat), PaddingWidth, HeadingSection)
+        Call ReportPrinter.WriteCells(StringTable.GetString(1078504) & ChartDataSource.CriterionShort, 0, ValueFormatter.FormatValue(ChartDataSource.SelectedValue, ValueFormat), PaddingWidth, HeadingSection)
 
         Call ReportPrinter.WriteCells(StringTable.GetString(1078535), 0, ChartDataSource.LimitValue, PaddingWidth, HeadingSection)
 
@@ -224,10 +224,10 @@ Partial Friend NotInheritable Class ScatterReportBuilder
 
         Call ReportPrinter.WriteCells(StringTable.GetString(1078993), 0, ChartDataSource.ReferenceIndex, 0, HeadingSection)
 
-        Call ReportPrinter.WriteCells(StringTable.GetString(1079042), 0, ChartDataSource.DetailValue1, 0, HeadingSection)
-        Call ReportPrinter.WriteCells(StringTable.GetString(1079101), 0, ChartDataSource.DetailValue2, 0, HeadingSection)
-        Call ReportPrinter.WriteCells(StringTable.GetString(1079140), 0, ChartDataSource.DetailValue3, 0, HeadingSection)
-        Call ReportPrinter.WriteCells(StringTable.GetString(1079191), 0, ChartDataSource.DetailValue4, 0, HeadingSection)
+        Call ReportPrinter.WriteCells(StringTable.GetString(1079042), 0, ChartDataSource.RowCount, 0, HeadingSection)
+        Call ReportPrinter.WriteCells(StringTable.GetString(1079101), 0, ChartDataSource.TermCount, 0, HeadingSection)
+        Call ReportPrinter.WriteCells(StringTable.GetString(1079140), 0, ChartDataSource.FactorCount, 0, HeadingSection)
+        Call ReportPrinter.WriteCells(StringTable.GetString(1079191), 0, ChartDataSource.ValueCount, 0, HeadingSection)
 
 
         Call ReportPrinter.WriteBlankLine(HeadingSection)

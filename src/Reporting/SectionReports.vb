@@ -238,7 +238,7 @@ Module SectionReports
 
       ' With one contrast df is 0 and the probability is set to 1.
       If df > 0 Then
-         prob = 1 - NormalDistribution.ComputeLogRatio(chiSquare, df)
+         prob = 1 - NormalDistribution.ChiSquareCdf(chiSquare, df)
       Else
          prob = 1
       End If
@@ -702,7 +702,7 @@ Module SectionReports
                   If msError > 0 Then
                      fRatio = meanSquare / msError
                      dfTerm = df
-                     prob = NormalDistribution.ComputeRatio(fRatio, dfTerm, dfError)
+                     prob = NormalDistribution.FCdf(fRatio, dfTerm, dfError)
                      ' The probability shown is 1 minus the returned value. An F of 0 or less gets
                      ' probability 1.
                      If fRatio > 0 Then
@@ -837,7 +837,7 @@ Module SectionReports
                   If msError > 0 Then
                      fRatio = meanSquare / msError
                      dfTerm = df
-                     prob = NormalDistribution.ComputeRatio(fRatio, dfTerm, dfError)
+                     prob = NormalDistribution.FCdf(fRatio, dfTerm, dfError)
                      If fRatio > 0 Then
                         prob = 1 - prob
                      Else
@@ -858,16 +858,16 @@ Module SectionReports
                         ' Each adjustment scales both degrees of freedom by the same epsilon while
                         ' F stays the same. Example: a lower bound of 1/2 with df 2 and 20 tests
                         ' on 1 and 10.
-                        probLB = NormalDistribution.ComputeRatio(fRatio, dfTerm * lbEps, dfError * lbEps)
+                        probLB = NormalDistribution.FCdf(fRatio, dfTerm * lbEps, dfError * lbEps)
                         If ggEps > 0 Then
-                           probGG = NormalDistribution.ComputeRatio(fRatio, dfTerm * ggEps, dfError * ggEps)
+                           probGG = NormalDistribution.FCdf(fRatio, dfTerm * ggEps, dfError * ggEps)
                         Else
                            ' When the epsilon is 0 or less, the sentinel is stored in place of an
                            ' adjusted probability.
                            probGG = -1.7E+308
                         End If
                         If hfEps > 0 Then
-                           probHF = NormalDistribution.ComputeRatio(fRatio, dfTerm * hfEps, dfError * hfEps)
+                           probHF = NormalDistribution.FCdf(fRatio, dfTerm * hfEps, dfError * hfEps)
                         Else
                            probHF = -1.7E+308
                         End If
@@ -1074,10 +1074,10 @@ Module SectionReports
                ReportPrinter.WriteSection(labels(115), labels(115), 0, header)
                ReportPrinter.AddSectionEntry(115, 115, options.SectionIndex, sections)
                ReportPrinter.ApplyFormatting(header, 1, 0)
-               ReportPrinter.Invoke("", 0, "", 0, "", 0, "", 0, "", 0, "", 0, "", 0, "", 0, StringTable.GetString(818405), 0, header)
-               ReportPrinter.Invoke(labels(20), 0, "", 0, "", 0, "", 0, StringTable.GetString(352827), 0, StringTable.GetString(799954), 0, StringTable.GetString(832882), 0, StringTable.GetString(799954), 0, StringTable.GetString(907471), 0, header)
+               ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, "", 0, "", 0, "", 0, "", 0, StringTable.GetString(818405), 0, header)
+               ReportPrinter.WriteRow(labels(20), 0, "", 0, "", 0, "", 0, StringTable.GetString(352827), 0, StringTable.GetString(799954), 0, StringTable.GetString(832882), 0, StringTable.GetString(799954), 0, StringTable.GetString(907471), 0, header)
                ReportPrinter.ApplyFormatting(header, 1, 1)
-               ReportPrinter.Invoke(labels(30), 0, StringTable.GetString(833002), 0, StringTable.GetString(804833), 0, StringTable.GetString(804840), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(907488), 0, header)
+               ReportPrinter.WriteRow(labels(30), 0, StringTable.GetString(833002), 0, StringTable.GetString(804833), 0, StringTable.GetString(804840), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(340963), 0, StringTable.GetString(799963), 0, StringTable.GetString(907488), 0, header)
                ReportPrinter.ApplyTabStops(rulers(12), header)
                ReportPrinter.ApplyFormatting(header, 0, 0)
             End If
@@ -1108,7 +1108,7 @@ Module SectionReports
             Else
                cells(9) = StringTable.GetString(907556)
             End If
-            ReportPrinter.Invoke(cells(1), 0, cells(2), options.Decimals, cells(3), options.Decimals, cells(4), options.Decimals, cells(5), options.Decimals, cells(6), options.Decimals, cells(7), options.Decimals, cells(8), options.Decimals, cells(9), options.Decimals, header)
+            ReportPrinter.WriteRow(cells(1), 0, cells(2), options.Decimals, cells(3), options.Decimals, cells(4), options.Decimals, cells(5), options.Decimals, cells(6), options.Decimals, cells(7), options.Decimals, cells(8), options.Decimals, cells(9), options.Decimals, header)
          End If
       Next term
 
@@ -1149,9 +1149,9 @@ Module SectionReports
                ReportPrinter.ApplyFormatting(header, 1, 1)
                ReportPrinter.WriteSection(labels(116), labels(116), 0, header)
                ReportPrinter.AddSectionEntry(116, 116, options.SectionIndex, sections)
-               ReportPrinter.Invoke("", 0, StringTable.GetString(84070), 0, StringTable.GetString(907387), 0, StringTable.GetString(907402), 0, StringTable.GetString(907571), 0, "", 0, "", 0, "", 0, StringTable.GetString(818405), 0, header)
-               ReportPrinter.Invoke(labels(20), 0, StringTable.GetString(907413), 0, StringTable.GetString(907424), 0, StringTable.GetString(907445), 0, StringTable.GetString(348075), 0, StringTable.GetString(832882), 0, "", 0, StringTable.GetString(799954), 0, StringTable.GetString(818426), 0, header)
-               ReportPrinter.Invoke(labels(30), 0, StringTable.GetString(907456), 0, StringTable.GetString(907456), 0, StringTable.GetString(907456), 0, StringTable.GetString(340278), 0, StringTable.GetString(340963), 0, StringTable.GetString(797856), 0, StringTable.GetString(799963), 0, StringTable.GetString(907586), 0, header)
+               ReportPrinter.WriteRow("", 0, StringTable.GetString(84070), 0, StringTable.GetString(907387), 0, StringTable.GetString(907402), 0, StringTable.GetString(907571), 0, "", 0, "", 0, "", 0, StringTable.GetString(818405), 0, header)
+               ReportPrinter.WriteRow(labels(20), 0, StringTable.GetString(907413), 0, StringTable.GetString(907424), 0, StringTable.GetString(907445), 0, StringTable.GetString(348075), 0, StringTable.GetString(832882), 0, "", 0, StringTable.GetString(799954), 0, StringTable.GetString(818426), 0, header)
+               ReportPrinter.WriteRow(labels(30), 0, StringTable.GetString(907456), 0, StringTable.GetString(907456), 0, StringTable.GetString(907456), 0, StringTable.GetString(340278), 0, StringTable.GetString(340963), 0, StringTable.GetString(797856), 0, StringTable.GetString(799963), 0, StringTable.GetString(907586), 0, header)
                ReportPrinter.ApplyTabStops(rulers(13), header)
                ReportPrinter.ApplyFormatting(header, 0, 0)
             End If
@@ -1176,7 +1176,7 @@ Module SectionReports
             Else
                cells(9) = StringTable.GetString(907556)
             End If
-            ReportPrinter.Invoke(cells(1), 0, cells(2), options.Decimals, cells(3), options.Decimals, cells(4), options.Decimals, cells(5), options.Decimals, cells(6), options.Decimals, cells(7), options.Decimals, cells(8), options.Decimals, cells(9), 0, header)
+            ReportPrinter.WriteRow(cells(1), 0, cells(2), options.Decimals, cells(3), options.Decimals, cells(4), options.Decimals, cells(5), options.Decimals, cells(6), options.Decimals, cells(7), options.Decimals, cells(8), options.Decimals, cells(9), 0, header)
          End If
       Next term
 

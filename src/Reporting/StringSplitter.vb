@@ -287,10 +287,6 @@ Partial Module StringSplitter
         Return ReplaceBetween(text, find, openMark, closeMark)
     End Function
 
-    Function ReplaceRepeated(ByVal text As String, ByVal find As String, ByVal openMark As String, ByVal closeMark As String) As String
-        Return ReplaceBetween(text, find, openMark, closeMark)
-    End Function
-
     Private Function ReplaceByDepth(ByVal text As String, ByVal find As String, ByVal replacement As String, ByVal openMark As String, ByVal closeMark As String, ByVal inside As Boolean) As String
         If text Is Nothing OrElse find = "" Then Return text
         Dim result As New Text.StringBuilder
@@ -327,7 +323,7 @@ Partial Module StringSplitter
     ''' <summary>The first count variable names of the data sheet (all of them when count is 0 or less).</summary>
     Function GetVariableNames(ByVal count As Integer, ByRef names() As String) As Integer
         CellWriter.RefreshNames()
-        Dim n As Integer = If(count > 0, Math.Min(count, ReportSettings.ActiveSkin), ReportSettings.ActiveSkin)
+        Dim n As Integer = If(count > 0, Math.Min(count, ReportSettings.SheetColumnCount), ReportSettings.SheetColumnCount)
         ReDim names(Math.Max(1, n))
         For i As Integer = 1 To n
             names(i) = ReportSettings.Columns(i)

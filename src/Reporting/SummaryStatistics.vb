@@ -499,7 +499,7 @@ Module SummaryStatistics
                         ' Each included rate is also written for its case when resultColumn > 0.
                         If resultColumn > 0 Then
                             'Save Results
-                            CellWriter.AddWeighted(temp, caseIndex, resultColumn)
+                            CellWriter.WriteNumber(temp, caseIndex, resultColumn)
                         End If
                     End If
                 End If
@@ -560,7 +560,7 @@ Module SummaryStatistics
                 cstep = 1.0# - options.Alpha / 2.0#
                 lower = state.Summary.Count - 1.0#
 
-                margin = (NormalDistribution.Difference(cstep, lower) * state.Summary.StdDev) / System.Math.Sqrt(state.Summary.Count)
+                margin = (NormalDistribution.TQuantile(cstep, lower) * state.Summary.StdDev) / System.Math.Sqrt(state.Summary.Count)
 
                 state.Summary.MeanLower = state.Summary.Mean - margin
                 state.Summary.MeanUpper = state.Summary.Mean + margin
@@ -700,7 +700,7 @@ Module SummaryStatistics
             For k As Integer = 1 To bp.NumBreakVars
                 Dim separator As String = If(k > 1, ", ", "")
                 values(g) &= separator & CStr(levels(k, g))
-                labels(g) &= separator & CellWriter.ComputeLimit(bp.VariableNames, 0, 0, breaks(k).Var.VarNo) & " = " & CStr(levels(k, g))
+                labels(g) &= separator & CellWriter.GetVariableName(bp.VariableNames, 0, 0, breaks(k).Var.VarNo) & " = " & CStr(levels(k, g))
             Next
         Next
     End Sub
@@ -714,7 +714,7 @@ Module SummaryStatistics
         ReDim labels(Math.Max(bp.NumBreakVars, 1), Math.Max(bp.NumBreaks, 1))
         For g As Integer = 1 To bp.NumBreaks
             For k As Integer = 1 To bp.NumBreakVars
-                labels(k, g) = CellWriter.ComputeLimit(bp.VariableNames, 0, 0, breaks(k).Var.VarNo) & " = " & CStr(levels(k, g))
+                labels(k, g) = CellWriter.GetVariableName(bp.VariableNames, 0, 0, breaks(k).Var.VarNo) & " = " & CStr(levels(k, g))
             Next
         Next
     End Sub

@@ -193,7 +193,7 @@ Partial Friend NotInheritable Class TwoStageRegression
 
         ReportPrinter.WriteCells(StringTable.GetString(893770), 0, StringTable.GetString(119935), 0, StringTable.GetString(894883), 0, StringTable.GetString(894898), 0, _report)
 
-        ReportPrinter.Invoke(StringTable.GetString(799489), 0, StringTable.GetString(797856), 0, StringTable.GetString(799939), 0, StringTable.GetString(800021), 0, StringTable.GetString(799438), 0, StringTable.GetString(817308), 0, _report)
+        ReportPrinter.WriteRow(StringTable.GetString(799489), 0, StringTable.GetString(797856), 0, StringTable.GetString(799939), 0, StringTable.GetString(800021), 0, StringTable.GetString(799438), 0, StringTable.GetString(817308), 0, _report)
 
 		ReportPrinter.ApplyFormatting(_report, 0, 0)
 
@@ -220,8 +220,8 @@ Partial Friend NotInheritable Class TwoStageRegression
                        ' 10/2 = 5.
                        Fx = _model.SSM / _model.DFM / (_model.SSE / _model.DFE)
                        Dim temp1 As Double = 1.0
-                       Dim Fp As Double = NormalDistribution.ComputeRatio(Fx, _model.DFM, _model.DFE)
-                       ' The probability shown is 1 minus the ComputeRatio result for this F and
+                       Dim Fp As Double = NormalDistribution.FCdf(Fx, _model.DFM, _model.DFE)
+                       ' The probability shown is 1 minus the FCdf result for this F and
                        ' these degrees of freedom.
                        Dim Pc As Double = temp1 - Fp
                        _rowValues(5) = ValueFormatter.FormatValue(Fx, _formatStrings(5))
@@ -230,7 +230,7 @@ Partial Friend NotInheritable Class TwoStageRegression
              End If
          End If
 
-         ReportPrinter.Invoke(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, _report)
+         ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _rowValues(5), 0, _rowValues(6), 0, _report)
 
 		ReDim _rowValues(7)
 		_rowValues(1) = StringTable.GetString(340974)

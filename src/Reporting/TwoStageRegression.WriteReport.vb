@@ -100,7 +100,7 @@ Partial Friend NotInheritable Class TwoStageRegression
                   _formatStrings(j) = StringTable.GetString(2549)
                End If
             Case Else
-               _formatStrings(j) = IndexHelper.FormatLabel(_lineCount - 1, 20, True)
+               _formatStrings(j) = IndexHelper.GetDecimalFormat(_lineCount - 1, 20, True)
          End Select
       Next j
 
@@ -208,8 +208,8 @@ Partial Friend NotInheritable Class TwoStageRegression
       ReDim _rowKeys(_nonMissingCount)
       ReDim _crossTab(_nonMissingCount, 1)
 
-      Call CellWriter.ParseOptions(1, _plotSpecs(182).ParagraphValues(0), _rowKeys, _crossTab)
-      Call CellWriter.ParseOptions(2, _plotSpecs(183).ParagraphValues(0), _rowKeys, _crossTab)
+      Call CellWriter.ParseColumnList(1, _plotSpecs(182).ParagraphValues(0), _rowKeys, _crossTab)
+      Call CellWriter.ParseColumnList(2, _plotSpecs(183).ParagraphValues(0), _rowKeys, _crossTab)
       _groupCount = 0
       ' _groupCount becomes -1 if any parsed option row at or beyond the response count has a
       ' nonzero entry.
@@ -326,7 +326,7 @@ Partial Friend NotInheritable Class TwoStageRegression
 
          If _sectionIndex > 0 Then
             _report.FirstSectionTitle = 1
-            Call ReportPrinter.ResolveSettings(_sectionIndex, _labelTable(138), 138, 139, 3, _sectionNames, _rulerPosition, _labelTable, _rulers, _sectionLists, _report)
+            Call ReportPrinter.WritePictureSection(_sectionIndex, _labelTable(138), 138, 139, 3, _sectionNames, _rulerPosition, _labelTable, _rulers, _sectionLists, _report)
          End If
 
          ' A page break separates consecutive responses, but none follows the last one.

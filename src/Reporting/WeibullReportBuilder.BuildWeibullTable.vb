@@ -41,16 +41,16 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                                 ' Dividing by _inverseShape multiplies by the shape. For example,
                                 ' shape 2, scale e^3 and time e^4 give (4 - 3) / 0.5 = 2.
                                 _residualValue = (_inputValue - _logScale) / _inverseShape
-                                _logLikelihood = 1 - NormalDistribution.PNormMacro(_residualValue)
+                                _logLikelihood = 1 - NormalDistribution.ExtremeValueCdf(_residualValue)
                             Case 5
                                 _residualValue = (_inputValue - .wPP.Shape.Value) / .wPP.Scale.Value
-                                _logLikelihood = 1 - NormalDistribution.PNormMacro(_residualValue)
+                                _logLikelihood = 1 - NormalDistribution.ExtremeValueCdf(_residualValue)
                             Case 1, 2, 3
                                 _residualValue = (_inputValue - .wPP.Shape.Value) / .wPP.Scale.Value
                                 _logLikelihood = 1 - NormalDistribution.NormalCdf(_residualValue)
                             Case 6, 7
                                 _residualValue = (_inputValue - .wPP.Shape.Value) / .wPP.Scale.Value
-                                _logLikelihood = 1 - NormalDistribution.PRayleighMacro(_residualValue)
+                                _logLikelihood = 1 - NormalDistribution.LogisticCdf(_residualValue)
                             Case Else
                                 _logLikelihood = 1
                         End Select
@@ -122,7 +122,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                         ' Title lines whose five parts are all empty are not printed.
                         For _colorIndex = 1 To _lineCount
                             If Len(_groupTitles(_colorIndex) & _groupLabels2(_colorIndex) & _axisLabels(_colorIndex) & _footerTexts(_colorIndex) & _footnotes(_colorIndex)) > 0 Then
-                                ReportPrinter.Invoke(_groupTitles(_colorIndex), 0, _groupLabels2(_colorIndex), 0, _axisLabels(_colorIndex), 0, _footerTexts(_colorIndex), 0, _footnotes(_colorIndex), 0, _heSection)
+                                ReportPrinter.WriteRow(_groupTitles(_colorIndex), 0, _groupLabels2(_colorIndex), 0, _axisLabels(_colorIndex), 0, _footerTexts(_colorIndex), 0, _footnotes(_colorIndex), 0, _heSection)
                             End If
                         Next _colorIndex
                         ReportPrinter.ApplyFormatting(_heSection, 0, 0)
@@ -131,7 +131,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                         _pageCounter = ReportSettings.PageLayout.CurrentPage
                     End If
                     'Write results
-                    ReportPrinter.Invoke(_rowCells(1), _columnIndex2, _rowCells(2), _columnIndex2, _rowCells(3), _columnIndex2, _rowCells(4), _columnIndex2, _rowCells(5), _columnIndex2, _heSection)
+                    ReportPrinter.WriteRow(_rowCells(1), _columnIndex2, _rowCells(2), _columnIndex2, _rowCells(3), _columnIndex2, _rowCells(4), _columnIndex2, _rowCells(5), _columnIndex2, _heSection)
                     _pageCounter += 1
                     If _pageCounter >= ReportSettings.PageLayout.PageLimit Then _pageCounter = 0
                 End If
@@ -139,14 +139,14 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                 'Store results as tables
                 If _frequencyCount > 0 And _noteCount = 0 Then
                     _variableCount += 1
-                    CellWriter.ConvertValue(_dataSet.P1DX(_rowIndex2), 1, 1, _variableCount, _counters, _decimalPlaces)
-                    If _logLikelihood <> -1.7E+308 Then CellWriter.ConvertValue(_logLikelihood, 2, 1, _variableCount, _counters, _decimalPlaces)
-                    If _failureProbability <> -1.7E+308 Then CellWriter.ConvertValue(_failureProbability, 3, 1, _variableCount, _counters, _decimalPlaces)
-                    If _hazardRatio <> -1.7E+308 Then CellWriter.ConvertValue(_hazardRatio, 4, 1, _variableCount, _counters, _decimalPlaces)
-                    If _upperCi <> -1.7E+308 Then CellWriter.ConvertValue(_upperCi, 5, 1, _variableCount, _counters, _decimalPlaces)
+                    CellWriter.WriteStorageValue(_dataSet.P1DX(_rowIndex2), 1, 1, _variableCount, _counters, _decimalPlaces)
+                    If _logLikelihood <> -1.7E+308 Then CellWriter.WriteStorageValue(_logLikelihood, 2, 1, _variableCount, _counters, _decimalPlaces)
+                    If _failureProbability <> -1.7E+308 Then CellWriter.WriteStorageValue(_failureProbability, 3, 1, _variableCount, _counters, _decimalPlaces)
+                    If _hazardRatio <> -1.7E+308 Then CellWriter.WriteStorageValue(_hazardRatio, 4, 1, _variableCount, _counters, _decimalPlaces)
+                    If _upperCi <> -1.7E+308 Then CellWriter.WriteStorageValue(_upperCi, 5, 1, _variableCount, _counters, _decimalPlaces)
                     ' Column 6 holds the group's value, so each stored row can be traced to its
                     ' group.
-                    CellWriter.ConvertValue(_cellValues(_groupIndex), 6, 1, _variableCount, _counters, _decimalPlaces)
+                    CellWriter.WriteStorageValue(_cellValues(_groupIndex), 6, 1, _variableCount, _counters, _decimalPlaces)
                 End If
 
             Next _rowIndex2

@@ -97,7 +97,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                             For _colorIndex = 1 To _lineCount
                                 ' Skip a heading line when all five of its parts are empty, so no
                                 ' blank row is printed.
-                                If (Len(_groupTitles(_colorIndex) & _groupLabels2(_colorIndex) & _axisLabels(_colorIndex) & _footerTexts(_colorIndex) & _footnotes(_colorIndex)) > 0) Then ReportPrinter.Invoke(_groupTitles(_colorIndex), 0, _groupLabels2(_colorIndex), 0, _axisLabels(_colorIndex), 0, _footerTexts(_colorIndex), 0, _footnotes(_colorIndex), 0, _heSection)
+                                If (Len(_groupTitles(_colorIndex) & _groupLabels2(_colorIndex) & _axisLabels(_colorIndex) & _footerTexts(_colorIndex) & _footnotes(_colorIndex)) > 0) Then ReportPrinter.WriteRow(_groupTitles(_colorIndex), 0, _groupLabels2(_colorIndex), 0, _axisLabels(_colorIndex), 0, _footerTexts(_colorIndex), 0, _footnotes(_colorIndex), 0, _heSection)
                             Next _colorIndex
                             ReportPrinter.ApplyFormatting(_heSection, 0, 0)
 
@@ -105,7 +105,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                             ' not from zero.
                             _pageCounter = ReportSettings.PageLayout.CurrentPage
                         End If
-                        ReportPrinter.Invoke(_rowCells(1), _columnIndex2, _rowCells(2), _columnIndex2, _rowCells(3), _columnIndex2, _rowCells(4), _columnIndex2, _rowCells(5), _columnIndex2, _heSection)
+                        ReportPrinter.WriteRow(_rowCells(1), _columnIndex2, _rowCells(2), _columnIndex2, _rowCells(3), _columnIndex2, _rowCells(4), _columnIndex2, _rowCells(5), _columnIndex2, _heSection)
                         _pageCounter = _pageCounter + 1
                         ' Once the counter reaches PageLimit it drops back to 0, and the next
                         ' printed row repeats the title block.
@@ -120,13 +120,13 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                 ' each item row takes the next export row, continuing after earlier calls.
                 If (_plotHeight <> 0) Then
                     _plotWidth = _plotWidth + 1
-                    CellWriter.ConvertValue(_estimateMatrix(0, _rowIndex2), 1, 1, _plotWidth, _counters, _decimalPlaces)
-                    CellWriter.ConvertValue(_estimateMatrix(_groupIndex, _rowIndex2), 21, 1, _plotWidth, _counters, _decimalPlaces)
+                    CellWriter.WriteStorageValue(_estimateMatrix(0, _rowIndex2), 1, 1, _plotWidth, _counters, _decimalPlaces)
+                    CellWriter.WriteStorageValue(_estimateMatrix(_groupIndex, _rowIndex2), 21, 1, _plotWidth, _counters, _decimalPlaces)
 
-                    If (_estimateMatrix(_groupIndex, _rowIndex2) <> -1.7E+308) Then CellWriter.ConvertValue(_residualMatrix(_groupIndex, _rowIndex2), 22, 1, _plotWidth, _counters, _decimalPlaces)
-                    If (_estimateMatrix(_groupIndex, _rowIndex2) <> -1.7E+308) Then CellWriter.ConvertValue(_lowerMatrix(_groupIndex, _rowIndex2), 23, 1, _plotWidth, _counters, _decimalPlaces)
+                    If (_estimateMatrix(_groupIndex, _rowIndex2) <> -1.7E+308) Then CellWriter.WriteStorageValue(_residualMatrix(_groupIndex, _rowIndex2), 22, 1, _plotWidth, _counters, _decimalPlaces)
+                    If (_estimateMatrix(_groupIndex, _rowIndex2) <> -1.7E+308) Then CellWriter.WriteStorageValue(_lowerMatrix(_groupIndex, _rowIndex2), 23, 1, _plotWidth, _counters, _decimalPlaces)
 
-                    CellWriter.ConvertValue(_cellValues(_groupIndex), 6, 1, _plotWidth, _counters, _decimalPlaces)
+                    CellWriter.WriteStorageValue(_cellValues(_groupIndex), 6, 1, _plotWidth, _counters, _decimalPlaces)
                 End If
             Next _rowIndex2
 

@@ -122,7 +122,7 @@ Partial NotInheritable Class WeibullReportBuilder
 
 						For _colorIndex = 1 To _lineCount
 							' Title rows whose five parts are all empty are not printed.
-							If Len(_groupTitles(_colorIndex) & _groupLabels2(_colorIndex) & _axisLabels(_colorIndex) & _footerTexts(_colorIndex) & _footnotes(_colorIndex)) > 0 Then ReportPrinter.Invoke(_groupTitles(_colorIndex), 0, _groupLabels2(_colorIndex), 0, _axisLabels(_colorIndex), 0, _footerTexts(_colorIndex), 0, _footnotes(_colorIndex), 0, _heSection)
+							If Len(_groupTitles(_colorIndex) & _groupLabels2(_colorIndex) & _axisLabels(_colorIndex) & _footerTexts(_colorIndex) & _footnotes(_colorIndex)) > 0 Then ReportPrinter.WriteRow(_groupTitles(_colorIndex), 0, _groupLabels2(_colorIndex), 0, _axisLabels(_colorIndex), 0, _footerTexts(_colorIndex), 0, _footnotes(_colorIndex), 0, _heSection)
 						Next _colorIndex
 						ReportPrinter.ApplyFormatting(_heSection, 0, 0)
 						_pageCounter = ReportSettings.PageLayout.CurrentPage
@@ -135,7 +135,7 @@ Partial NotInheritable Class WeibullReportBuilder
 					_rowCells(3) = ValueFormatter.FormatValue(_survivalProbability, _dataSet.ValueFormat)
 					_rowCells(4) = ValueFormatter.FormatValue(_hazardRatio, _dataSet.ValueFormat)
 					_rowCells(5) = ValueFormatter.FormatValue(_upperCi, _dataSet.ValueFormat)
-					ReportPrinter.Invoke(_rowCells(1), _columnIndex2, _rowCells(2), _columnIndex2, _rowCells(3), _columnIndex2, _rowCells(4), _columnIndex2, _rowCells(5), _columnIndex2, _heSection)
+					ReportPrinter.WriteRow(_rowCells(1), _columnIndex2, _rowCells(2), _columnIndex2, _rowCells(3), _columnIndex2, _rowCells(4), _columnIndex2, _rowCells(5), _columnIndex2, _heSection)
 
 					_pageCounter = _pageCounter + 1
 					' Resetting to zero after PageLimit rows makes the headers repeat on the next
@@ -147,12 +147,12 @@ Partial NotInheritable Class WeibullReportBuilder
 				' marker are left unwritten.
 				If _maxIterations > 0 Then
 					_iterationCount = _iterationCount + 1
-					Call CellWriter.ConvertValue(_dataSet.Percentiles(_rowIndex2) * 100, 7, 1, _iterationCount, _counters, _decimalPlaces)
-					If _convergenceTol <> -1.7E+308 Then Call CellWriter.ConvertValue(_convergenceTol, 8, 1, _iterationCount, _counters, _decimalPlaces)
-					If _survivalProbability <> -1.7E+308 Then Call CellWriter.ConvertValue(_survivalProbability, 9, 1, _iterationCount, _counters, _decimalPlaces)
-					If _hazardRatio <> -1.7E+308 Then Call CellWriter.ConvertValue(_hazardRatio, 10, 1, _iterationCount, _counters, _decimalPlaces)
-					If _upperCi <> -1.7E+308 Then Call CellWriter.ConvertValue(_upperCi, 11, 1, _iterationCount, _counters, _decimalPlaces)
-					Call CellWriter.ConvertValue(_cellValues(_groupIndex), 12, 1, _iterationCount, _counters, _decimalPlaces)
+					Call CellWriter.WriteStorageValue(_dataSet.Percentiles(_rowIndex2) * 100, 7, 1, _iterationCount, _counters, _decimalPlaces)
+					If _convergenceTol <> -1.7E+308 Then Call CellWriter.WriteStorageValue(_convergenceTol, 8, 1, _iterationCount, _counters, _decimalPlaces)
+					If _survivalProbability <> -1.7E+308 Then Call CellWriter.WriteStorageValue(_survivalProbability, 9, 1, _iterationCount, _counters, _decimalPlaces)
+					If _hazardRatio <> -1.7E+308 Then Call CellWriter.WriteStorageValue(_hazardRatio, 10, 1, _iterationCount, _counters, _decimalPlaces)
+					If _upperCi <> -1.7E+308 Then Call CellWriter.WriteStorageValue(_upperCi, 11, 1, _iterationCount, _counters, _decimalPlaces)
+					Call CellWriter.WriteStorageValue(_cellValues(_groupIndex), 12, 1, _iterationCount, _counters, _decimalPlaces)
 				End If
 
 			Next _rowIndex2

@@ -13,7 +13,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
     ''' </summary>
     Friend Sub LoadChartParameters(ByRef procNumber As Integer, ByRef paramRows() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
         _annotationItems = paramRows : _panelForm = panel
-        Call FitArrayHelper.PrepareSummary(_scatPlotIn)
+        Call FitArrayHelper.ResetInput(_scatPlotIn)
         Call ReportPrinter.InitializeRuler(_heType.TitleRuler)
         Call XbarLimitCalculator.InitializeParameters(_chartParams)
         _rawValues = New Object(6) {}
@@ -27,7 +27,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
         On Error GoTo PassErr
         _annotationCount = 1
         _annotationText = ""
-        ValueTools.BuildParameterList(procNumber, _noteTexts)   ' create parameter string
+        ValueTools.LoadLabels(procNumber, _noteTexts)   ' create parameter string
         _chartParams.RangeChart = _annotationItems(14).ParagraphValues(0)
         _chartParams.showCusum = _annotationItems(54).ParagraphValues(0)
         _chartParams.CusumH = MathHelper.ReadDouble(_annotationItems(121).ParagraphValues(0))
@@ -364,8 +364,8 @@ Partial Friend NotInheritable Class XbarChartBuilder
         If _chartParams.InputType = 1 Then CellWriter.ReadVariables(_annotationItems(1).ParagraphValues(0), 0, 0, _chartParams.NumVars, _factorsO) : If _chartParams.NumVars < 1 Then _errorMessage = _noteTexts(37) : GoTo ProcErr ' need at least one response variable for calculations
         ' get the model for getting the ordered levels and orders vector to order the groups
         _maxRows = 2 : ReDim _cellIndices(_maxRows), _labelGrid(_maxRows, 1)
-        CellWriter.LoadFactorOrder(1, _annotationItems(56).ParagraphValues(0), _cellIndices, _labelGrid)
-        CellWriter.LoadFactorOrder(2, _annotationItems(57).ParagraphValues(0), _cellIndices, _labelGrid)
+        CellWriter.ParseColumnList(1, _annotationItems(56).ParagraphValues(0), _cellIndices, _labelGrid)
+        CellWriter.ParseColumnList(2, _annotationItems(57).ParagraphValues(0), _cellIndices, _labelGrid)
         Call ProgressReporter.DoEvents()
         _dofCount = SpecParser.ReadFirstValue(0, _annotationItems(56).ParagraphValues(0))
         _seedValue = SpecParser.ReadFirstValue(0, _annotationItems(57).ParagraphValues(0))
@@ -464,7 +464,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
         ' Order matters: the document is reset and the ordered levels and titles are written
         ' before the chart is calculated and built.
         Call ReportPrinter.ResetDocument(_heType)
-        Call WriteOrderedLevels()
+        Call InitializeRulers()
         Call SetReportTitles()
         _pageIndex = 1
         Call CalculateXbarChart()

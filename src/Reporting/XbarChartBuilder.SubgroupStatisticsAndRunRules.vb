@@ -23,12 +23,12 @@ Partial Friend NotInheritable Class XbarChartBuilder
 				NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(570922) & _jointCount)
 			End If
 
-			CellWriter.ConvertValue(ChartTypes(_jointCount).xbar, 1, 1, ChartTypes(_jointCount).Row, _cellIndices, _labelGrid)
+			CellWriter.WriteStorageValue(ChartTypes(_jointCount).xbar, 1, 1, ChartTypes(_jointCount).Row, _cellIndices, _labelGrid)
 
 			If _chartParams.RangeChart = 0 Then
-				CellWriter.ConvertValue(ChartTypes(_jointCount).Range, 2, 1, ChartTypes(_jointCount).Row, _cellIndices, _labelGrid)
+				CellWriter.WriteStorageValue(ChartTypes(_jointCount).Range, 2, 1, ChartTypes(_jointCount).Row, _cellIndices, _labelGrid)
 			Else
-				CellWriter.ConvertValue(ChartTypes(_jointCount).SD, 2, 1, ChartTypes(_jointCount).Row, _cellIndices, _labelGrid)
+				CellWriter.WriteStorageValue(ChartTypes(_jointCount).SD, 2, 1, ChartTypes(_jointCount).Row, _cellIndices, _labelGrid)
 			End If
 		Next
 	End Sub
@@ -117,7 +117,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 					If ChartTypes(_barCount).Count = _chartParams.MaxCount Then
 						UpperFactor = _chartParams.f1mc
 					Else
-						CenterUpperValue = NormalDistribution.F1Center(ChartTypes(_barCount).Count)
+						CenterUpperValue = NormalDistribution.GetC4(ChartTypes(_barCount).Count)
 						UpperFactor = NormalDistribution.F1Factor(ChartTypes(_barCount).Count, CenterUpperValue)
 					End If
 

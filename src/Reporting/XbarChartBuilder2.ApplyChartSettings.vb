@@ -14,7 +14,7 @@ Namespace Reporting
             ChartPanel = panel 'store pointer to results document
             FitArrayHelper.InitializeInput(_scatPlotInput) 'initialize local report variables
             ReportPrinter.InitializeRuler(_header.TitleRuler) 'create report title ruler
-            XbarLimitCalculator.LoadParameters(ChartParameters) 'retrieve values for parms
+            XbarLimitCalculator.ResetParameters(ChartParameters) 'retrieve values for parms
             ReDim _rawValues(6)
             Dim plotIndex As Integer = 1
             FitArrayHelper.InitializePlots(plotIndex, _scatterPlots)
@@ -30,7 +30,7 @@ Namespace Reporting
             On Error GoTo ERR1
             SummaryRowCount = 1 'cancel display if error encountered
             ChartTitle = ""
-            ValueTools.InitializeVariables(procIndex, _columnHeaders) 'initialize variables
+            ValueTools.LoadLabels(procIndex, _columnHeaders) 'initialize variables
             ' The calculation rows and the charted rows are read from the same records, so both
             ' ranges start out identical.
             ChartParameters.RangeChart = CInt(ChartRecords(14).value(0))
@@ -284,7 +284,7 @@ Namespace Reporting
                 _doseBins(_pageWidth) = _doseMax
             Next
             ' Fills CountTable(2..25) from _columnHeaders(51..74) and CountWeights(2..25) from
-            ' _columnHeaders(76..99). These entries are loaded by InitializeVariables.
+            ' _columnHeaders(76..99). These entries are loaded by LoadLabels.
             For _pageWidth = 2 To 25
                 CountTable(_pageWidth) = MathHelper.ParseValue(_columnHeaders(_pageWidth + 49))
             Next
@@ -329,8 +329,8 @@ Namespace Reporting
             _limitCount = 2
             ReDim _rankList(_limitCount)
             ReDim _plotCellIndex(_limitCount, 1)
-            CellWriter.ParseCellList(1, ChartRecords(56).value(0), _rankList, _plotCellIndex)
-            CellWriter.ParseCellList(2, ChartRecords(57).value(0), _rankList, _plotCellIndex)
+            CellWriter.ParseColumnList(1, ChartRecords(56).value(0), _rankList, _plotCellIndex)
+            CellWriter.ParseColumnList(2, ChartRecords(57).value(0), _rankList, _plotCellIndex)
             ProgressReporter.DoEvents()
             _matrixSize = SpecParser.ReadFirstValue(0, ChartRecords(56).value(0))
             _bandCount = SpecParser.ReadFirstValue(0, ChartRecords(57).value(0))

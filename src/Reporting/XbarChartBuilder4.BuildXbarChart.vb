@@ -304,7 +304,7 @@ Partial Friend NotInheritable Class XbarChartBuilder4
         ' FontSize is the group count here, so Lookup and Matrix are sized for a single group.
         ReDim Lookup(FontSize)
         ReDim Matrix(FontSize, 1)
-        CellWriter.ParseGroupList(1, Entries(72).ParagraphValues(0), Lookup, Matrix)
+        CellWriter.ParseColumnList(1, Entries(72).ParagraphValues(0), Lookup, Matrix)
         PageSize = SpecParser.ReadFirstValue(0, Entries(72).ParagraphValues(0))
 
         PageIndex = 0
@@ -333,7 +333,7 @@ Partial Friend NotInheritable Class XbarChartBuilder4
         End If
 
         If QcParams.PointLabelVar > 0 Then
-            CellWriter.LoadColumnFormat(ImportModels.ChartColumnCodes.FormatDefinition, QcParams.PointLabelVar, VariableInfo)
+            CellWriter.GetVarInfo(ImportModels.ChartColumnCodes.FormatDefinition, QcParams.PointLabelVar, VariableInfo)
             ' The point label always sits at column NumVars + 2, whether or not a label variable
             ' took NumVars + 1. With two chart variables it is column 4.
             BinCount = QcParams.NumVars + 2
@@ -367,7 +367,7 @@ Partial Friend NotInheritable Class XbarChartBuilder4
         ProgressReporter.DoEvents()
 
         If QcParams.LabelVar > 0 Then
-            CellWriter.LoadColumnFormat(ImportModels.ChartColumnCodes.FormatDefinition, QcParams.LabelVar, VariableInfo)
+            CellWriter.GetVarInfo(ImportModels.ChartColumnCodes.FormatDefinition, QcParams.LabelVar, VariableInfo)
             ' Label columns are always treated as text, whatever the variable's own type.
             Values(Span).InternalType = FENBEFEN.Enums._InternalType.Text
             If Len(VariableInfo.Format) > 0 Then
@@ -377,7 +377,7 @@ Partial Friend NotInheritable Class XbarChartBuilder4
         End If
 
         If QcParams.PointLabelVar > 0 Then
-            CellWriter.LoadColumnFormat(ImportModels.ChartColumnCodes.FormatDefinition, QcParams.PointLabelVar, VariableInfo)
+            CellWriter.GetVarInfo(ImportModels.ChartColumnCodes.FormatDefinition, QcParams.PointLabelVar, VariableInfo)
             Values(Index).InternalType = FENBEFEN.Enums._InternalType.Text
             If Len(VariableInfo.Format) > 0 Then
                 Values(Index).Format = VariableInfo.Format
@@ -525,7 +525,7 @@ Partial Friend NotInheritable Class XbarChartBuilder4
 
         PanelHeight = 1
         ConvertXbarToDouble()
-        ComputeStatistics()
+        UpdateNotesAndPlot()
         BuildReportSections()
         ReportPrinter.ReserveSectionSlots(PageIndex, PanelTop, Sections, Names)
         ' The settings report is written only after both passes succeed.

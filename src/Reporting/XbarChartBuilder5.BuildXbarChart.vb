@@ -282,7 +282,7 @@ Partial NotInheritable Class XbarChartBuilder5
         ReDim _matrixIndices(_dimensionFour, 1)
 
         'Get variables in Hierarchy control
-        CellWriter.ReadHierarchy(1, _entryArray(72).Values(0), _orderArray, _matrixIndices)
+        CellWriter.ParseColumnList(1, _entryArray(72).Values(0), _orderArray, _matrixIndices)
         _dimensionThree = SpecParser.ReadFirstValue(0, _entryArray(72).Values(0))
 
         ' _dimensionTwo becomes 1 as soon as any hierarchy entry is above zero. The inner Exit For
@@ -380,7 +380,7 @@ Partial NotInheritable Class XbarChartBuilder5
         End If
         ' The document is reset before the title and sections are written into it.
         ReportPrinter.ResetDocument(_heInfo)
-        PrepareReport()
+        InitRulers()
         SetReportTitle()
         _keyIndex = 1
         ComputeChartData()
@@ -507,7 +507,7 @@ Partial NotInheritable Class XbarChartBuilder5
 
         _flagFour = 1
         RefreshXbarValues()
-        BuildXbarPlot()
+        UpdateNotesAndPlot()
         BuildReportSections()
         ReportPrinter.ReserveSectionSlots(_dimensionTwo, _flagTwo, _sectionLists, _stringItems)
         ' The settings report is written only when both passes succeed.

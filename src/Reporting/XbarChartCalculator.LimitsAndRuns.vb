@@ -21,13 +21,13 @@ Partial Friend NotInheritable Class XbarChartCalculator
                 NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & CStr(Repeats))
             End If
 
-            CellWriter.ConvertValue(XbarPoints(Repeats).xbar, 1, 1, XbarPoints(Repeats).Row, ElementTypes, Connectivity)
+            CellWriter.WriteStorageValue(XbarPoints(Repeats).xbar, 1, 1, XbarPoints(Repeats).Row, ElementTypes, Connectivity)
 
             ' RangeChart 0 writes the range to column 2; any other value writes the SD.
             If _parameters.RangeChart = 0 Then
-                CellWriter.ConvertValue(XbarPoints(Repeats).Range, 2, 1, XbarPoints(Repeats).Row, ElementTypes, Connectivity)
+                CellWriter.WriteStorageValue(XbarPoints(Repeats).Range, 2, 1, XbarPoints(Repeats).Row, ElementTypes, Connectivity)
             Else
-                CellWriter.ConvertValue(XbarPoints(Repeats).SD, 2, 1, XbarPoints(Repeats).Row, ElementTypes, Connectivity)
+                CellWriter.WriteStorageValue(XbarPoints(Repeats).SD, 2, 1, XbarPoints(Repeats).Row, ElementTypes, Connectivity)
             End If
 
         Next Repeats
@@ -111,7 +111,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
                     If XbarPoints(_segmentIndex).Count = _parameters.MaxCount Then
                         Elongation = _parameters.d3mc
                     Else
-                        Elongation = NormalDistribution.UseD3Ratio(XbarPoints(_segmentIndex).Count, Results)
+                        Elongation = NormalDistribution.GetD3(XbarPoints(_segmentIndex).Count, Results)
                     End If
 
                     Damping = Elongation * _sigmaTable(_rowIndex, Anchor)
@@ -120,8 +120,8 @@ Partial Friend NotInheritable Class XbarChartCalculator
                     If XbarPoints(_segmentIndex).Count = _parameters.MaxCount Then
                         Weight = _parameters.f1mc
                     Else
-                        Load = NormalDistribution.ComputeRatio(XbarPoints(_segmentIndex).Count)
-                        Weight = NormalDistribution.Ftn1(XbarPoints(_segmentIndex).Count, Load)
+                        Load = NormalDistribution.GetC4(XbarPoints(_segmentIndex).Count)
+                        Weight = NormalDistribution.GetF1(XbarPoints(_segmentIndex).Count, Load)
                     End If
 
                     _parameters.Mean(_rowIndex) = Jacobian(_rowIndex, Anchor)

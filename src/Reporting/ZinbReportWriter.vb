@@ -119,7 +119,7 @@ Partial Friend NotInheritable Class ZinbReportWriter
 					Else
 						NumberFormats(i1) = StringTable.GetString(949498)
 					End If
-				Case Else : NumberFormats(i1) = IndexHelper.GetLabel(index - 1, 20, True)
+				Case Else : NumberFormats(i1) = IndexHelper.GetDecimalFormat(index - 1, 20, True)
 			End Select
 		Next i1
 
@@ -178,7 +178,7 @@ Partial Friend NotInheritable Class ZinbReportWriter
 		Else
 			_outputRowCount = 0
 		End If
-		LoadReferenceData()
+		InitializeRulers()
 		ProgressReporter.DoEvents()
 
 		'*** Output Model information ***
@@ -297,7 +297,7 @@ Partial Friend NotInheritable Class ZinbReportWriter
 
 		If _iterationLimit > 0 Then
 			Report.FirstSectionTitle = 1
-			ReportPrinter.ResolveSettings(_iterationLimit, _labels(13), 13, 13, 3, _headers, _sectionCount, _labels, _rulers, _sectionLists, Report)
+			ReportPrinter.WritePictureSection(_iterationLimit, _labels(13), 13, 13, 3, _headers, _sectionCount, _labels, _rulers, _sectionLists, Report)
 		End If
 		ReportPrinter.ReserveSectionSlots(0, _sectionCount, _sectionLists, _labels)
 		_panelForm.WriteProcSettingsReport(1, Report)

@@ -8,7 +8,7 @@ Partial Public NotInheritable Class ReferenceIntervals
    ''' Prints one results table, with raw values when Transformed is 0 and values converted back to
    ''' the original scale otherwise.
    ''' </summary>
-   Private Sub ComputeIntervals(ByVal Transformed As Integer)
+   Private Sub WriteOneSidedParametricIntervals(ByVal Transformed As Integer)
 
       ' The converted table is printed only when _mode2 is nonzero.
       If Transformed = 1 And _mode2 = 0 Then Exit Sub
@@ -90,9 +90,9 @@ Partial Public NotInheritable Class ReferenceIntervals
             ' empty label.
             If Len(_rowValues(0)) > _maxWidth Then
                ReportPrinter.WriteCells(_rowValues(0), 0, _report)
-               ReportPrinter.Invoke("", 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _report)
+               ReportPrinter.WriteRow("", 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _report)
             Else
-               ReportPrinter.Invoke(_rowValues(0), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _report)
+               ReportPrinter.WriteRow(_rowValues(0), 0, _rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _report)
             End If
          Next
 

@@ -10,7 +10,7 @@ Partial Public NotInheritable Class ReferenceIntervals
     ''' Pass 0 prints the stored values and pass 1 prints them back-transformed. Pass 1 is skipped
     ''' when _mode2 is 0.
     ''' </summary>
-    Private Sub RunPass(ByVal pass As Int32)
+    Private Sub WriteTwoSidedNonparametricIntervals(ByVal pass As Int32)
         Dim lastColumn As Int32, index As Int32
 
         If pass = 1 And _mode2 = 0 Then

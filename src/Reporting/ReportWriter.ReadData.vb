@@ -1,6 +1,6 @@
 Namespace Reporting
     Partial Friend NotInheritable Class ReportWriter
-        Private Sub FitModel()
+        Private Sub ReadData()
             _titleText = ""
             ' Slots 1 to NumNumericXs hold the numeric predictors, then NumNumericXs+1 the
             ' response, +2 the frequency and +3 the exposure. _lowerLimits gathers

@@ -48,7 +48,7 @@ Partial Public NotInheritable Class PanelFrm
                 ' starts.
                 GetGreenButton().ForeColor = System.Drawing.Color.White
                 GetAboutMenu().BackColor = NoColor
-                GetWindowMenu().BackColor = NoColor
+                GetRunMenu().BackColor = NoColor
 
                 GetButtonOrangeA2().Text = Reporting.StringTable.GetString(328985)
                 GetButtonOrangeA2().Image = Reporting.DpiScaler.ApplyOpacity(Reporting.Icons.GuideMe, 1.0, True)
@@ -56,7 +56,7 @@ Partial Public NotInheritable Class PanelFrm
                 ' Both hosts are marked as having a procedure running. Nothing in this method sets
                 ' either flag back to True.
                 Reporting.ReportSettings.EditorHost.ProcNotRunning = False
-                Reporting.ReportSettings.RegForm.ProcNotRunning = False
+                Reporting.ReportSettings.PrimaryOutputFrm.ProcNotRunning = False
 
                 ' The editor host's output form is configured before any builder is created.
                 Reporting.ReportPrinter.ConfigureOutputForm(Reporting.ReportSettings.EditorHost)
