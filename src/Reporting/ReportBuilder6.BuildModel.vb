@@ -305,8 +305,8 @@ Partial Friend NotInheritable Class ReportBuilder6
 
 
         'Analyze each Y variable.
-        For _fontSize = 1 To _regressionModel.NumYVars
-            _regressionModel.YNum = _fontSize
+        For _yIndex = 1 To _regressionModel.NumYVars
+            _regressionModel.YNum = _yIndex
             ' An error left in S.ErrStr is moved to FormError and cleared, so this run stops and
             ' the next call starts with an empty S.ErrStr.
             If Len(_regressionModel.S.ErrStr) > 0 Then
@@ -411,7 +411,7 @@ Partial Friend NotInheritable Class ReportBuilder6
 
             NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(897219))
 
-            _colorIndex = 0
+            _pictureCount = 0
 
             ' Plots, title and page break are produced only for a built model with ErrorSpec 0.
             ' Otherwise this response adds nothing more to the report.
@@ -429,12 +429,12 @@ Partial Friend NotInheritable Class ReportBuilder6
                 If _dataBlocks(232).Values(0) <> 0 Then
                     plotTitle = StringTable.GetString(897462) & _regressionModel.Mdl.VLab(_regressionModel.YPos)
                     plotSubtitle = StringTable.GetString(567891) & _regressionModel.Mdl.VLab(_regressionModel.YPos)
-                    PlotRenderer.CreateHistogram("", _dataBlocks(84).Values(0), _dataBlocks(85).Values(0), _dataBlocks(84).SelectedIndex, _colorIndex, _labels, _regressionModel.NumNoMissResid, _regressionModel.A.Resid, plotTitle, plotSubtitle, _panel)
+                    PlotRenderer.CreateHistogram("", _dataBlocks(84).Values(0), _dataBlocks(85).Values(0), _dataBlocks(84).SelectedIndex, _pictureCount, _labels, _regressionModel.NumNoMissResid, _regressionModel.A.Resid, plotTitle, plotSubtitle, _panel)
                     ProgressReporter.DoEvents()
                 End If
                 If _dataBlocks(231).Values(0) <> 0 Then
                     probPlotTitle = StringTable.GetString(567891) & _regressionModel.Mdl.VLab(_regressionModel.YPos)
-                    PlotRenderer.CreateProbPlot(_dataBlocks(88), _dataBlocks(89), _precision, _colorIndex, _labels, _regressionModel.NumNoMissResid, _regressionModel.A.Resid, probPlotTitle, _panel, 1, 0)
+                    PlotRenderer.CreateProbPlot(_dataBlocks(88), _dataBlocks(89), _precision, _pictureCount, _labels, _regressionModel.NumNoMissResid, _regressionModel.A.Resid, probPlotTitle, _panel, 1, 0)
                 End If
                 NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(1069939))
 
@@ -488,14 +488,14 @@ Partial Friend NotInheritable Class ReportBuilder6
 
 
                 'If multiple y's then start a new page
-                If _fontSize < _regressionModel.NumYVars Then
+                If _yIndex < _regressionModel.NumYVars Then
                     ReportSettings.PageLayout.PageBreakFlag = -1
                     ReportPrinter.InsertPageBreakIfNeeded(_header)
                     ReportSettings.PageLayout.CurrentPage = 0
                 End If
                 ProgressReporter.DoEvents()
             End If
-        Next _fontSize
+        Next _yIndex
 
         'Add the table of contents to the top of the output.
         ReportPrinter.ReserveSectionSlots(_endIndex, _sectionIndex, _sectionList, _labels2)

@@ -138,42 +138,42 @@ Partial Friend NotInheritable Class ReportBuilder6
 			BuildSummaryPage()
 		End If
 
-		' _sampleSize picks the GenerateReport variant. Variant 5 exists only for robust fits, and
+		' _reportVariant picks the GenerateReport variant. Variant 5 exists only for robust fits, and
 		' 1 to 4 follow blocks 221 to 224.
 		If _regressionModel.Rob.Active <> 0 Then
 			If _dataBlocks(113).Values(0) <> 0 Then
-				_sampleSize = 5
+				_reportVariant = 5
 				GenerateReport()
 			End If
 		End If
 
 		If _dataBlocks(221).Values(0) <> 0 Then
-			_sampleSize = 1
+			_reportVariant = 1
 			GenerateReport()
 		End If
 
 		If _dataBlocks(222).Values(0) <> 0 Then
-			_sampleSize = 2
+			_reportVariant = 2
 			GenerateReport()
 		End If
 
 		If _dataBlocks(223).Values(0) <> 0 Then
-			_sampleSize = 3
+			_reportVariant = 3
 			GenerateReport()
 		End If
 
 		If _dataBlocks(224).Values(0) <> 0 Then
-			_sampleSize = 4
+			_reportVariant = 4
 			GenerateReport()
 		End If
 
 		If _dataBlocks(230).Values(0) <> 0 Then WriteObservationTable()
 
-		' Notes are printed only when _colorIndex is positive.
-		If _colorIndex > 0 Then
+		' Notes are printed only when _pictureCount is positive.
+		If _pictureCount > 0 Then
 			'****** Notes in Section 1
 			_header.FirstSectionTitle = 1
-			ReportPrinter.WritePictureSection(_colorIndex, _labels2(138), 138, 139, 21, _labels, _sectionIndex, _labels2, _rulers, _sectionList, _header)
+			ReportPrinter.WritePictureSection(_pictureCount, _labels2(138), 138, 139, 21, _labels, _sectionIndex, _labels2, _rulers, _sectionList, _header)
 		End If
 
 	End Sub

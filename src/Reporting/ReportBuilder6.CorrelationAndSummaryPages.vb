@@ -102,24 +102,24 @@ Partial Friend NotInheritable Class ReportBuilder6
                     _evValues(_rowCount, 1) = _regressionModel.Mat.AxxEv(_rowCount)
                 End If
 
-                _lineWidth = 0
+                _varianceTotal = 0
                 For _colIndex = 1 To _firstRow
                     If _analysisMode = 1 Then
                         If _regressionModel.Mat.CorrEv(_colIndex) > 0 Then
                             ' Each component adds its squared loading divided by its eigenvalue to
                             ' this variable's total. Components with an eigenvalue of zero or less
                             ' are skipped so that no division by zero occurs.
-                            _lineWidth = _lineWidth + (Pow(_regressionModel.Mat.CorrEvC(_rowCount, _colIndex), 2)) / (_regressionModel.Mat.CorrEv(_colIndex))
+                            _varianceTotal = _varianceTotal + (Pow(_regressionModel.Mat.CorrEvC(_rowCount, _colIndex), 2)) / (_regressionModel.Mat.CorrEv(_colIndex))
                         End If
                     Else
                         If _regressionModel.Mat.AxxEv(_colIndex) > 0 Then
-                            _lineWidth = _lineWidth + (Pow(_regressionModel.Mat.AxxEvC(_rowCount, _colIndex), 2)) / _regressionModel.Mat.AxxEv(_colIndex)
+                            _varianceTotal = _varianceTotal + (Pow(_regressionModel.Mat.AxxEvC(_rowCount, _colIndex), 2)) / _regressionModel.Mat.AxxEv(_colIndex)
                         End If
                     End If
                 Next
 
                 For _colIndex = 1 To _firstRow
-                    If _lineWidth > 0 Then
+                    If _varianceTotal > 0 Then
                         If _analysisMode = 1 Then
                             If (_regressionModel.Mat.CorrEv(_colIndex) > 0) Then
                                 ' Each cell is that component's percentage of the variable's
@@ -128,11 +128,11 @@ Partial Friend NotInheritable Class ReportBuilder6
                                 ' 88.9 and 11.1. The matrix is stored transposed: the row is the
                                 ' component, and the column is the variable offset by FixedColumn,
                                 ' because column 1 holds the eigenvalue.
-                                _evValues(_colIndex, _rowCount + _matPrinter.FixedColumn) = ((Pow(_regressionModel.Mat.CorrEvC(_rowCount, _colIndex), 2)) / (_regressionModel.Mat.CorrEv(_colIndex))) / _lineWidth * 100
+                                _evValues(_colIndex, _rowCount + _matPrinter.FixedColumn) = ((Pow(_regressionModel.Mat.CorrEvC(_rowCount, _colIndex), 2)) / (_regressionModel.Mat.CorrEv(_colIndex))) / _varianceTotal * 100
                             End If
                         Else
                             If _regressionModel.Mat.AxxEv(_colIndex) > 0 Then
-                                _evValues(_colIndex, _rowCount + _matPrinter.FixedColumn) = ((Pow(_regressionModel.Mat.AxxEvC(_rowCount, _colIndex), 2)) / _regressionModel.Mat.AxxEv(_colIndex)) / _lineWidth * 100
+                                _evValues(_colIndex, _rowCount + _matPrinter.FixedColumn) = ((Pow(_regressionModel.Mat.AxxEvC(_rowCount, _colIndex), 2)) / _regressionModel.Mat.AxxEv(_colIndex)) / _varianceTotal * 100
                             End If
                         End If
                     Else
@@ -166,7 +166,7 @@ Partial Friend NotInheritable Class ReportBuilder6
 
             ' Starting the previous R-squared at zero makes the first increment equal that term's
             ' own R-squared.
-            _marginTop = 0.0#
+            _previousR2 = 0.0#
             _header.FirstSectionTitle = 1
             For _termIndex = 1 To _regressionModel.SSMaxVars
                 ' A zero line count means this is the first row or a page limit was just reached,
@@ -196,12 +196,12 @@ Partial Friend NotInheritable Class ReportBuilder6
                 _rowValues(1) = _regressionModel.PS(_termIndex).NumTerms
                 _rowValues(2) = _regressionModel.PS(_termIndex).NumXs
                 _rowValues(3) = ValueFormatter.FormatValue(_regressionModel.PS(_termIndex).R2, _regressionModel.FmtCorr)
-                ' The increment must be taken before _marginTop is overwritten with the current
+                ' The increment must be taken before _previousR2 is overwritten with the current
                 ' R-squared. For example, R-squared values of 0.40 then 0.55 give increments of
                 ' 0.40 then 0.15.
-                _marginLeft = _regressionModel.PS(_termIndex).R2 - _marginTop
-                _marginTop = _regressionModel.PS(_termIndex).R2
-                _rowValues(4) = ValueFormatter.FormatValue(_marginLeft, _regressionModel.FmtCorr)
+                _r2Change = _regressionModel.PS(_termIndex).R2 - _previousR2
+                _previousR2 = _regressionModel.PS(_termIndex).R2
+                _rowValues(4) = ValueFormatter.FormatValue(_r2Change, _regressionModel.FmtCorr)
 
                 Call ReportPrinter.WriteCells(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), _defaultIndex, _rowValues(4), _defaultIndex, _header)
 

@@ -103,15 +103,15 @@ Namespace Reporting
                 'write section title
                 If _linesOnPage = 0 Then RegressionEngine2.BuildReportHeader(5, 0, _header, _rulers, _labels2, _regressionModel)
                 _linesOnPage = _linesOnPage + 1
-                _fontName = ""
+                _significanceMark = ""
                 ' A TvBeta of -1.7E+308 marks a beta that was not estimated; its power is then set
                 ' to the same marker and the decision column stays empty.
                 If _regressionModel.Mat.TvBeta(_termIndex) <> -1.7E+308 Then  'test whether this beta was estimated
-                    _pValue = NormalDistribution.TPower(0, _regressionModel.Mat.TvBeta(_termIndex), _regressionModel.df, _regressionModel.AlphaTests)
+                    _power = NormalDistribution.TPower(0, _regressionModel.Mat.TvBeta(_termIndex), _regressionModel.df, _regressionModel.AlphaTests)
                     ' A p-value equal to AlphaTests counts as significant.
-                    If _regressionModel.Mat.TpBeta(_termIndex) <= _regressionModel.AlphaTests Then _fontName = StringTable.GetString(199614) Else _fontName = StringTable.GetString(199621)
+                    If _regressionModel.Mat.TpBeta(_termIndex) <= _regressionModel.AlphaTests Then _significanceMark = StringTable.GetString(199614) Else _significanceMark = StringTable.GetString(199621)
                 Else
-                    _pValue = -1.7E+308
+                    _power = -1.7E+308
                 End If
 
                 'write results
@@ -121,8 +121,8 @@ Namespace Reporting
                 _rowValues(3) = ValueFormatter.FormatValue(_regressionModel.Mat.SeBeta(_termIndex), _regressionModel.FmtBeta)
                 _rowValues(4) = ValueFormatter.FormatValue(_regressionModel.Mat.TvBeta(_termIndex), _regressionModel.FmtT)
                 _rowValues(5) = ValueFormatter.FormatValue(_regressionModel.Mat.TpBeta(_termIndex), _regressionModel.FmtPr)
-                _rowValues(6) = _fontName
-                _rowValues(7) = ValueFormatter.FormatValue(_pValue, _regressionModel.FmtPr)
+                _rowValues(6) = _significanceMark
+                _rowValues(7) = ValueFormatter.FormatValue(_power, _regressionModel.FmtPr)
 
                 ReportPrinter.WriteCellRow(7, _regressionModel.SkipChars, _rowValues, _defaultIndex, _header)
 

@@ -118,17 +118,17 @@ Partial Friend NotInheritable Class ReportBuilder6
 
         ' The sum of eigenvalues is the base for the percentage columns. Eigenvalues 3 and 1 give
         ' 75% and 25%, cumulative 75 and 100.
-        _scale = 0
+        _eigenvalueSum = 0
         For _termIndex = 1 To _firstRow
             If _analysisMode = 1 Then
-                _scale = _scale + _regressionModel.Mat.CorrEv(_termIndex)
+                _eigenvalueSum = _eigenvalueSum + _regressionModel.Mat.CorrEv(_termIndex)
             Else
-                _scale = _scale + _regressionModel.Mat.AxxEv(_termIndex)
+                _eigenvalueSum = _eigenvalueSum + _regressionModel.Mat.AxxEv(_termIndex)
             End If
         Next _termIndex
 
         _cumulativePercent = 0
-        _minY = 1
+        _maxEigenvalueRatio = 1
 
         For _termIndex = 1 To _firstRow
             _groupNames(_termIndex) = Format((_termIndex), "")
@@ -139,8 +139,8 @@ Partial Friend NotInheritable Class ReportBuilder6
             End If
 
             ' If the sum is not positive, the percentage and cumulative columns stay zero.
-            If _scale > 0 Then
-                _evValues(_termIndex, 2) = (_evValues(_termIndex, 1) / _scale) * 100
+            If _eigenvalueSum > 0 Then
+                _evValues(_termIndex, 2) = (_evValues(_termIndex, 1) / _eigenvalueSum) * 100
                 _cumulativePercent = _cumulativePercent + _evValues(_termIndex, 2)
                 _evValues(_termIndex, 3) = _cumulativePercent
             End If
@@ -154,13 +154,13 @@ Partial Friend NotInheritable Class ReportBuilder6
             End If
 
             ' Keeps the largest ratio seen, starting at 1, to pick the footer.
-            If _evValues(_termIndex, 4) > _minY Then _minY = _evValues(_termIndex, 4)
+            If _evValues(_termIndex, 4) > _maxEigenvalueRatio Then _maxEigenvalueRatio = _evValues(_termIndex, 4)
         Next _termIndex
 
         ' The footer note is chosen by the largest ratio, with thresholds at 1000 and 100.
-        If _minY >= 1000 Then
+        If _maxEigenvalueRatio >= 1000 Then
             _matPrinter.Footer1 = _labels2(83)
-        ElseIf _minY >= 100 Then
+        ElseIf _maxEigenvalueRatio >= 100 Then
             _matPrinter.Footer1 = _labels2(82)
         Else
             _matPrinter.Footer1 = _labels2(81)

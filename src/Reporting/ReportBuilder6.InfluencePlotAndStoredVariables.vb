@@ -124,10 +124,10 @@ Partial Friend NotInheritable Class ReportBuilder6
 			' never exceeds NumRows, and index 0 is never used.
 			ReDim points(.NumRows)
 			_regressionModel.DfBetasFlag = 0
-			' -1.7E+308 marks a missing value throughout this method. For plot type 1, _maxX holds
+			' -1.7E+308 marks a missing value throughout this method. For plot type 1, _previousResidual holds
 			' the previous used row's prediction, so it must start at the marker: the first used
 			' row then yields no point.
-			_maxX = -1.7E+308
+			_previousResidual = -1.7E+308
 			For rowIndex = 1 To .NumRows
 				' Yields to the UI every 1000 rows so long fits don't freeze the form. The final
 				' call after the loop covers the remainder.
@@ -141,11 +141,11 @@ Partial Friend NotInheritable Class ReportBuilder6
 					RegressionEngine2.ComputePrediction(row, _currentObservation, _regressionModel)
 					Select Case plotType
 						Case 1 '1 Y vs Predicted Y
-							If _maxX <> -1.7E+308 And _currentObservation.Fit.Residual <> -1.7E+308 Then
+							If _previousResidual <> -1.7E+308 And _currentObservation.Fit.Residual <> -1.7E+308 Then
 								pointCount = pointCount + 1
 								With points(pointCount)
 									.Y = _currentObservation.Fit.Residual
-									.X = _maxX
+									.X = _previousResidual
 									.Group = 1
 									.W = 1
 									.F = 1
@@ -156,7 +156,7 @@ Partial Friend NotInheritable Class ReportBuilder6
 							' prediction therefore suppresses both its own point and the next
 							' row's point. Example: with predictions 4, missing, 6, 7, the only
 							' point is (6, 7).
-							_maxX = _currentObservation.Fit.Residual
+							_previousResidual = _currentObservation.Fit.Residual
 						Case 2 '2 RowNumber
 							pointCount = pointCount + 1
 							With points(pointCount)
@@ -248,7 +248,7 @@ Partial Friend NotInheritable Class ReportBuilder6
 				' NumRows is narrowed to the points actually filled, so the plot reads no empty
 				' entries. When no row qualifies, nothing is written.
 				.NumRows = pointCount
-				PlotWriter2.WritePlot(parms, points, _colorIndex, _labels, _dataBlocks(optionIndex).Values(0), _panel)
+				PlotWriter2.WritePlot(parms, points, _pictureCount, _labels, _dataBlocks(optionIndex).Values(0), _panel)
 			End If
 		End With
 	End Sub

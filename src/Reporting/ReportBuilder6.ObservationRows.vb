@@ -16,7 +16,7 @@ Friend NotInheritable Partial Class ReportBuilder6
         ' Nothing at all is printed when the bound exceeds MaxRows, because the exit comes before
         ' any section entry or header. For case 5 the bound is Nobs scaled by WCut, e.g. 1000 *
         ' 0.05 = 50; other cases compare Nobs itself.
-        If _sampleSize = 5 Then
+        If _reportVariant = 5 Then
             If _regressionModel.Nobs * _regressionModel.Rob.WCut > ReportSettings.MaxRows Then
                 Exit Sub
             End If
@@ -31,7 +31,7 @@ Friend NotInheritable Partial Class ReportBuilder6
         ReportSettings.PageLayout.OutputWidth = 4 + _regressionModel.Nobs
 
         _linesOnPage = 0
-        Select Case _sampleSize
+        Select Case _reportVariant
             Case 1
                 ReportPrinter.AddSectionEntry(149, 95, _sectionIndex, _sectionList)
             Case 2
@@ -62,14 +62,14 @@ Friend NotInheritable Partial Class ReportBuilder6
 
             ' The printed case number is the absolute value of this entry, so a negative entry
             ' prints as positive.
-            _responseCount = _regressionModel.A.RowUsed(_outlierCount)
-            RegressionEngine2.ComputePrediction(_responseCount, _currentObservation, _regressionModel)
+            _usedRow = _regressionModel.A.RowUsed(_outlierCount)
+            RegressionEngine2.ComputePrediction(_usedRow, _currentObservation, _regressionModel)
 
             ' ReDim without Preserve resets every element each row, so a column skipped by a guard
             ' below (5, or 6 in case 3) prints empty instead of repeating the previous row's
             ' value.
             ReDim _rowValues(7)
-            Select Case _sampleSize
+            Select Case _reportVariant
                 Case 1
                     ' Unless AllRows is 1, only observations whose Result equals -1.7E+308 are
                     ' printed.
@@ -77,10 +77,10 @@ Friend NotInheritable Partial Class ReportBuilder6
                         ' The header is built only before the first row printed since the count
                         ' was last zeroed.
                         If _linesOnPage = 0 Then
-                            RegressionEngine2.BuildReportHeader(1, _sampleSize, _header, _rulers, _labels2, _regressionModel)
+                            RegressionEngine2.BuildReportHeader(1, _reportVariant, _header, _rulers, _labels2, _regressionModel)
                         End If
                         _linesOnPage = _linesOnPage + 1
-                        _rowValues(1) = System.Math.Abs(_responseCount)
+                        _rowValues(1) = System.Math.Abs(_usedRow)
                         _rowValues(2) = ValueFormatter.FormatValue(_currentObservation.ActualY, _regressionModel.FmtY)
                         _rowValues(3) = ValueFormatter.FormatValue(_currentObservation.Pred.Mean, _regressionModel.FmtY)
                         _rowValues(4) = ValueFormatter.FormatValue(_currentObservation.Pred.MeanLimits.SE, _regressionModel.FmtY)
@@ -91,10 +91,10 @@ Friend NotInheritable Partial Class ReportBuilder6
                 Case 2
                     If _regressionModel.AllRows = 1 Or _currentObservation.ActualY = -1.7E+308 Then
                         If _linesOnPage = 0 Then
-                            RegressionEngine2.BuildReportHeader(1, _sampleSize, _header, _rulers, _labels2, _regressionModel)
+                            RegressionEngine2.BuildReportHeader(1, _reportVariant, _header, _rulers, _labels2, _regressionModel)
                         End If
                         _linesOnPage = _linesOnPage + 1
-                        _rowValues(1) = System.Math.Abs(_responseCount)
+                        _rowValues(1) = System.Math.Abs(_usedRow)
                         _rowValues(2) = ValueFormatter.FormatValue(_currentObservation.ActualY, _regressionModel.FmtY)
                         _rowValues(3) = ValueFormatter.FormatValue(_currentObservation.Pred.Mean, _regressionModel.FmtY)
                         _rowValues(4) = ValueFormatter.FormatValue(_currentObservation.Pred.PredLimits.SE, _regressionModel.FmtY)
@@ -105,10 +105,10 @@ Friend NotInheritable Partial Class ReportBuilder6
                 Case 3
                     If _regressionModel.AllRows = 1 Or _currentObservation.ActualY = -1.7E+308 Then
                         If _linesOnPage = 0 Then
-                            RegressionEngine2.BuildReportHeader(1, _sampleSize, _header, _rulers, _labels2, _regressionModel)
+                            RegressionEngine2.BuildReportHeader(1, _reportVariant, _header, _rulers, _labels2, _regressionModel)
                         End If
                         _linesOnPage = _linesOnPage + 1
-                        _rowValues(1) = System.Math.Abs(_responseCount)
+                        _rowValues(1) = System.Math.Abs(_usedRow)
                         _rowValues(2) = ValueFormatter.FormatValue(_currentObservation.ActualY, _regressionModel.FmtY)
                         _rowValues(3) = ValueFormatter.FormatValue(_currentObservation.Pred.Mean, _regressionModel.FmtY)
                         _rowValues(4) = ValueFormatter.FormatValue(_currentObservation.Pred.Residual, _regressionModel.FmtY)
@@ -130,10 +130,10 @@ Friend NotInheritable Partial Class ReportBuilder6
                     ' is what keeps that value out when AllRows is not 1.
                     If _regressionModel.AllRows = 1 Or System.Math.Abs(_currentObservation.Pred.DelStudRes) > 2 And _currentObservation.Pred.DelStudRes <> -1.7E+308 Then
                         If _linesOnPage = 0 Then
-                            RegressionEngine2.BuildReportHeader(1, _sampleSize, _header, _rulers, _labels2, _regressionModel)
+                            RegressionEngine2.BuildReportHeader(1, _reportVariant, _header, _rulers, _labels2, _regressionModel)
                         End If
                         _linesOnPage = _linesOnPage + 1
-                        _rowValues(1) = System.Math.Abs(_responseCount)
+                        _rowValues(1) = System.Math.Abs(_usedRow)
                         _rowValues(2) = ValueFormatter.FormatValue(_currentObservation.Pred.StudRes, _regressionModel.FmtCorr)
                         _rowValues(3) = ValueFormatter.FormatValue(_currentObservation.Pred.DelStudRes, _regressionModel.FmtCorr)
                         _rowValues(4) = ValueFormatter.FormatValue(_currentObservation.Pred.Leverage, _regressionModel.FmtCorr)
@@ -147,10 +147,10 @@ Friend NotInheritable Partial Class ReportBuilder6
                     ' Case 5 ignores AllRows; only rows with Probability at or below WCut print.
                     If _currentObservation.RobustWeight <= _regressionModel.Rob.WCut Then
                         If _linesOnPage = 0 Then
-                            RegressionEngine2.BuildReportHeader(1, _sampleSize, _header, _rulers, _labels2, _regressionModel)
+                            RegressionEngine2.BuildReportHeader(1, _reportVariant, _header, _rulers, _labels2, _regressionModel)
                         End If
                         _linesOnPage = _linesOnPage + 1
-                        _rowValues(1) = System.Math.Abs(_responseCount)
+                        _rowValues(1) = System.Math.Abs(_usedRow)
                         _rowValues(2) = ValueFormatter.FormatValue(_currentObservation.ActualY, _regressionModel.FmtY)
                         _rowValues(3) = ValueFormatter.FormatValue(_currentObservation.Pred.Mean, _regressionModel.FmtY)
                         _rowValues(4) = ValueFormatter.FormatValue(_currentObservation.Pred.Residual, _regressionModel.FmtY)

@@ -69,16 +69,16 @@ Partial Friend NotInheritable Class ReportBuilder6
 	End Sub
 
 	Private Sub WriteInterceptBlock()
-		_decimalPlaces = 0
+		_bootstrapPictureCount = 0
 		If _regressionModel.BT.Active <> 0.0# Then
 			' B(0) is charted only when Mdl.NoInt is 0.
 			If _regressionModel.Mdl.NoInt = 0 Then
-				PlotRenderer.CreateHistogram("", _dataBlocks(84).Values(0), CInt(_dataBlocks(85).Values(0)), _dataBlocks(84).SelectedIndex, _decimalPlaces, _categories, _regressionModel.BT.Nb, _regressionModel.BT.MRB.B(0).X, StringTable.GetString(39112), StringTable.GetString(1163377), _panel)
+				PlotRenderer.CreateHistogram("", _dataBlocks(84).Values(0), CInt(_dataBlocks(85).Values(0)), _dataBlocks(84).SelectedIndex, _bootstrapPictureCount, _categories, _regressionModel.BT.Nb, _regressionModel.BT.MRB.B(0).X, StringTable.GetString(39112), StringTable.GetString(1163377), _panel)
 			End If
 
 			For _alphaIndex = 1 To _regressionModel.NAX
 				_termIndex = _regressionModel.i(_alphaIndex)
-				PlotRenderer.CreateHistogram("", _dataBlocks(84).Values(0), CInt(_dataBlocks(85).Values(0)), _dataBlocks(84).SelectedIndex, _decimalPlaces, _categories, _regressionModel.BT.Nb, _regressionModel.BT.MRB.B(_termIndex).X, StringTable.GetString(39112), StringTable.GetString(1163406) & _regressionModel.Mdl.XLab(_termIndex) & StringTable.GetString(36888), _panel)
+				PlotRenderer.CreateHistogram("", _dataBlocks(84).Values(0), CInt(_dataBlocks(85).Values(0)), _dataBlocks(84).SelectedIndex, _bootstrapPictureCount, _categories, _regressionModel.BT.Nb, _regressionModel.BT.MRB.B(_termIndex).X, StringTable.GetString(39112), StringTable.GetString(1163406) & _regressionModel.Mdl.XLab(_termIndex) & StringTable.GetString(36888), _panel)
 			Next _alphaIndex
 		End If
 	End Sub

@@ -32,19 +32,19 @@ Namespace Reporting
 
             ' Power stays at this sentinel when the F ratio is itself the sentinel or error df is
             ' not positive.
-            _pValue = -1.7E+308
+            _power = -1.7E+308
             If _regressionModel.FRatio <> -1.7E+308 Then
 
-                _meanValue = _regressionModel.NAX
-                _barSpacing = _regressionModel.DFe
+                _modelDF = _regressionModel.NAX
+                _errorDF = _regressionModel.DFe
                 ' The F distribution needs a positive denominator df, so zero error df leaves
                 ' power uncomputed.
-                If _barSpacing > 0 Then
+                If _errorDF > 0 Then
                     ' Power of the F test: the critical F at 1 - alpha, then the chance a
                     ' noncentral F exceeds it. Noncentrality is numerator df times F ratio, e.g.
                     ' NAX = 3 and FRatio = 4 give 12.
-                    _fCritical = NormalDistribution.InverseFDistribution(1 - _regressionModel.AlphaTests, _meanValue, _barSpacing) ' (1 - alpha, numerator df, denominator df)
-                    _pValue = 1 - NormalDistribution.NoncentralFProbability(_fCritical, _meanValue, _barSpacing, _meanValue * _regressionModel.FRatio)
+                    _fCritical = NormalDistribution.InverseFDistribution(1 - _regressionModel.AlphaTests, _modelDF, _errorDF) ' (1 - alpha, numerator df, denominator df)
+                    _power = 1 - NormalDistribution.NoncentralFProbability(_fCritical, _modelDF, _errorDF, _modelDF * _regressionModel.FRatio)
                 End If
             End If
 
@@ -62,7 +62,7 @@ Namespace Reporting
                 ValueFormatter.FormatValue(_regressionModel.MSModel, _regressionModel.FmtMS), _defaultIndex,
                 ValueFormatter.FormatValue(_regressionModel.FRatio, _regressionModel.FmtT), _defaultIndex,
                 ValueFormatter.FormatValue(_regressionModel.FFProb, _regressionModel.FmtPr), _defaultIndex,
-                ValueFormatter.FormatValue(_pValue, _regressionModel.FmtPr), _defaultIndex,
+                ValueFormatter.FormatValue(_power, _regressionModel.FmtPr), _defaultIndex,
                 _header)
 
             If _regressionModel.RSquare >= 0 Then

@@ -88,11 +88,11 @@ Partial Friend NotInheritable Class ReportBuilder6
 		ReDim _categories(4)
 		WriteInterceptBlock()
 
-		' The settings page is written only when _decimalPlaces is positive.
-		If _decimalPlaces > 0 Then
+		' The settings page is written only when _bootstrapPictureCount is positive.
+		If _bootstrapPictureCount > 0 Then
 			_header.PictureSizeFlag = _regressionModel.PictureSizeFlag
 			_header.FirstSectionTitle = 1
-			ReportPrinter.WritePictureSection(_decimalPlaces, StringTable.GetString(858604), 212, 212, 21, _categories, _sectionIndex, _labels2, _rulers, _sectionList, _header)
+			ReportPrinter.WritePictureSection(_bootstrapPictureCount, StringTable.GetString(858604), 212, 212, 21, _categories, _sectionIndex, _labels2, _rulers, _sectionList, _header)
 		End If
 	End Sub
 

@@ -8,8 +8,8 @@ Namespace Reporting
             _regressionModel.P = _regressionModel.NAX + 1.0 - _regressionModel.Mdl.NoInt
             _regressionModel.NP = _regressionModel.N - _regressionModel.P
             _regressionModel.NP1 = _regressionModel.N - _regressionModel.P - 1
-            _threshold = 0
-            _weight = 0
+            _dwDenominator = 0
+            _dwNumerator = 0
             If _regressionModel.N > 0 Then
                 ' Influence cut-offs. For example, P = 4 and N = 100 give 0.08, 0.12 and
                 ' 2*sqrt(0.04) = 0.4.
@@ -30,7 +30,7 @@ Namespace Reporting
             _regressionModel.SumAbsResid = 0
             ' Holds the previous used residual for the Durbin-Watson sum; the -1.7E+308 sentinel
             ' means no earlier row has been seen yet.
-            _sumSquares = -1.7E+308
+            _dwPreviousResidual = -1.7E+308
             If _dataBlocks(230).ParagraphValues(0) > 0 Then
                 _regressionModel.DfBetasFlag = 1
                 ReDim _matrix(_regressionModel.Nobs, _regressionModel.MC)
@@ -65,12 +65,12 @@ Namespace Reporting
             _regressionModel.AAPError = 0
             _regressionModel.AAPErrorN = 0
             For _outlierCount = 1 To _regressionModel.Nobs
-                _responseCount = _regressionModel.A.RowUsed(_outlierCount)
-                RegressionEngine2.ComputePrediction(_responseCount, _currentObservation, _regressionModel)
+                _usedRow = _regressionModel.A.RowUsed(_outlierCount)
+                RegressionEngine2.ComputePrediction(_usedRow, _currentObservation, _regressionModel)
                 ' Yields to the UI and reports progress every 200 rows.
                 If _outlierCount Mod 200 = 0 Then
                     ProgressReporter.DoEvents()
-                    NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & Math.Abs(_responseCount))
+                    NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & Math.Abs(_usedRow))
                 End If
                 ' Shift register: after the shift, _values(k) is the residual k rows back. The
                 ' shift runs for every row, including rows with a missing actual, so a lag counts
@@ -117,16 +117,16 @@ Namespace Reporting
                     ' and 1, because e/(1-h) is undefined at h = 1. The Durbin-Watson sums use the
                     ' same subset of rows.
                     If _currentObservation.Pred.Leverage > ReportSettings.Epsilon And _currentObservation.Pred.Leverage < 1 Then
-                        _tolerance = _currentObservation.Pred.PressResidual
+                        _pressResidual = _currentObservation.Pred.PressResidual
                         _regressionModel.PressAbs = _regressionModel.PressAbs + Math.Abs(_currentObservation.Pred.PressResidual)
                         _regressionModel.Press = _regressionModel.Press + _currentObservation.Pred.PressResidual ^ 2
-                        _threshold += _currentObservation.Pred.Residual ^ 2
-                        If _sumSquares <> -1.7E+308 Then
+                        _dwDenominator += _currentObservation.Pred.Residual ^ 2
+                        If _dwPreviousResidual <> -1.7E+308 Then
                             ' Sum of squared differences between successive used residuals. It is
-                            ' the numerator of Durbin-Watson; _threshold is the denominator.
-                            _weight += (_currentObservation.Pred.Residual - _sumSquares) ^ 2
+                            ' the numerator of Durbin-Watson; _dwDenominator is the denominator.
+                            _dwNumerator += (_currentObservation.Pred.Residual - _dwPreviousResidual) ^ 2
                         End If
-                        _sumSquares = _currentObservation.Pred.Residual
+                        _dwPreviousResidual = _currentObservation.Pred.Residual
                     End If
                     ' Non-missing residuals are packed from index 1. NumNoMissResid is both the
                     ' count and the last filled slot.
@@ -148,48 +148,48 @@ Namespace Reporting
                         If _regressionModel.S.SV(_termIndex).Active = 1 Then
                             Select Case _termIndex
                                 Case 1
-                                    CellWriter.WriteNumber(_currentObservation.Pred.Predicted, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.WriteNumber(_currentObservation.Pred.Predicted, _usedRow, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 2
-                                    CellWriter.WriteNumber(_currentObservation.Pred.Residual, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.WriteNumber(_currentObservation.Pred.Residual, _usedRow, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 3
-                                    CellWriter.WriteNumber(_currentObservation.Pred.MeanLimits.SE, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.WriteNumber(_currentObservation.Pred.MeanLimits.SE, _usedRow, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 4
-                                    CellWriter.WriteNumber(_currentObservation.Pred.MeanLimits.Lower, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.WriteNumber(_currentObservation.Pred.MeanLimits.Lower, _usedRow, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 5
-                                    CellWriter.WriteNumber(_currentObservation.Pred.MeanLimits.Upper, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.WriteNumber(_currentObservation.Pred.MeanLimits.Upper, _usedRow, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 6
-                                    CellWriter.WriteNumber(_currentObservation.Pred.PredLimits.SE, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.WriteNumber(_currentObservation.Pred.PredLimits.SE, _usedRow, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 7
-                                    CellWriter.WriteNumber(_currentObservation.Pred.PredLimits.Lower, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.WriteNumber(_currentObservation.Pred.PredLimits.Lower, _usedRow, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 8
-                                    CellWriter.WriteNumber(_currentObservation.Pred.PredLimits.Upper, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.WriteNumber(_currentObservation.Pred.PredLimits.Upper, _usedRow, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 9
-                                    CellWriter.WriteNumber(_currentObservation.Pred.StandardizedResidual, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.WriteNumber(_currentObservation.Pred.StandardizedResidual, _usedRow, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 10
-                                    CellWriter.WriteNumber(_currentObservation.Pred.Leverage, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.WriteNumber(_currentObservation.Pred.Leverage, _usedRow, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 11
-                                    CellWriter.WriteNumber(_currentObservation.Pred.RStudent, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.WriteNumber(_currentObservation.Pred.RStudent, _usedRow, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 12
-                                    CellWriter.WriteNumber(_currentObservation.Pred.CooksD, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.WriteNumber(_currentObservation.Pred.CooksD, _usedRow, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 13
-                                    CellWriter.WriteNumber(_currentObservation.Pred.Dffits, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.WriteNumber(_currentObservation.Pred.Dffits, _usedRow, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 14
-                                    CellWriter.WriteNumber(_currentObservation.Pred.CovRatio, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                    CellWriter.WriteNumber(_currentObservation.Pred.CovRatio, _usedRow, _regressionModel.S.SV(_termIndex).FCol)
                                 Case 15
                                     If _regressionModel.Rob.Active <> 0 Then
-                                        CellWriter.WriteNumber(_currentObservation.RobustWeight, _responseCount, _regressionModel.S.SV(_termIndex).FCol)
+                                        CellWriter.WriteNumber(_currentObservation.RobustWeight, _usedRow, _regressionModel.S.SV(_termIndex).FCol)
                                     End If
                                 Case 16
                                     ' Starting at NoInt includes term 0 when NoInt is 0.
                                     ' Subtracting NoInt keeps the first value in column FCol.
                                     For _columnIndex = _regressionModel.Mdl.NoInt To _regressionModel.NAX
                                         _labelOffset = _regressionModel.i(_columnIndex)
-                                        CellWriter.WriteNumber(_currentObservation.Pred.DfBetas(_labelOffset), _responseCount, _regressionModel.S.SV(_termIndex).FCol + _columnIndex - _regressionModel.Mdl.NoInt)
+                                        CellWriter.WriteNumber(_currentObservation.Pred.DfBetas(_labelOffset), _usedRow, _regressionModel.S.SV(_termIndex).FCol + _columnIndex - _regressionModel.Mdl.NoInt)
                                     Next
                                 Case 19
                                     For _columnIndex = 1 To _regressionModel.NAX
                                         _labelOffset = _regressionModel.i(_columnIndex)
-                                        CellWriter.WriteNumber(_currentObservation.Inputs.Xd(_labelOffset), _responseCount, _regressionModel.S.SV(_termIndex).FCol + _columnIndex - 1)
+                                        CellWriter.WriteNumber(_currentObservation.Inputs.Xd(_labelOffset), _usedRow, _regressionModel.S.SV(_termIndex).FCol + _columnIndex - 1)
                                     Next
                             End Select
                         End If
@@ -265,8 +265,8 @@ Namespace Reporting
             End If
             ' For example, residuals 1, -1, 1 give 8 / 3 = 2.67. A near-zero residual sum of
             ' squares yields the missing sentinel instead.
-            If Math.Abs(_threshold) > ReportSettings.Epsilon Then
-                _regressionModel.DW.DW = _weight / _threshold
+            If Math.Abs(_dwDenominator) > ReportSettings.Epsilon Then
+                _regressionModel.DW.DW = _dwNumerator / _dwDenominator
             Else
                 _regressionModel.DW.DW = -1.7E+308
             End If

@@ -26,19 +26,19 @@ Namespace Reporting
             End If
 
             'WRITE THE MODEL LINE OF THE MATRIX TEST TABLE
-            _pValue = -1.7E+308
+            _power = -1.7E+308
             If _regressionModel.FRatio <> -1.7E+308 Then
-                _meanValue = _regressionModel.NAX
-                _barSpacing = _regressionModel.DFe
-                If _barSpacing > 0 Then
-                    _fCritical = NormalDistribution.FInverse(1 - _regressionModel.AlphaTests, _meanValue, _barSpacing)
+                _modelDF = _regressionModel.NAX
+                _errorDF = _regressionModel.DFe
+                If _errorDF > 0 Then
+                    _fCritical = NormalDistribution.FInverse(1 - _regressionModel.AlphaTests, _modelDF, _errorDF)
                     ' Power is the chance a noncentral F with noncentrality df × F exceeds the
                     ' critical F at level AlphaTests. For example, NAX 3 and F ratio 4 give
                     ' noncentrality 12.
-                    _pValue = 1 - NormalDistribution.NoncentralFCdf(_fCritical, _meanValue, _barSpacing, _meanValue * _regressionModel.FRatio)
+                    _power = 1 - NormalDistribution.NoncentralFCdf(_fCritical, _modelDF, _errorDF, _modelDF * _regressionModel.FRatio)
                 End If
             End If
-            ReportPrinter.WriteRow(StringTable.GetString(584088), 0, _regressionModel.NAX, _defaultIndex, ValueFormatter.FormatValue(_regressionModel.RSquare, _regressionModel.FmtCorr), _defaultIndex, ValueFormatter.FormatValue(_regressionModel.SSModel, _regressionModel.FmtMS), _defaultIndex, ValueFormatter.FormatValue(_regressionModel.MSModel, _regressionModel.FmtMS), _defaultIndex, ValueFormatter.FormatValue(_regressionModel.FRatio, _regressionModel.FmtT), _defaultIndex, ValueFormatter.FormatValue(_regressionModel.FFProb, _regressionModel.FmtPr), _defaultIndex, ValueFormatter.FormatValue(_pValue, _regressionModel.FmtPr), _defaultIndex, _header)
+            ReportPrinter.WriteRow(StringTable.GetString(584088), 0, _regressionModel.NAX, _defaultIndex, ValueFormatter.FormatValue(_regressionModel.RSquare, _regressionModel.FmtCorr), _defaultIndex, ValueFormatter.FormatValue(_regressionModel.SSModel, _regressionModel.FmtMS), _defaultIndex, ValueFormatter.FormatValue(_regressionModel.MSModel, _regressionModel.FmtMS), _defaultIndex, ValueFormatter.FormatValue(_regressionModel.FRatio, _regressionModel.FmtT), _defaultIndex, ValueFormatter.FormatValue(_regressionModel.FFProb, _regressionModel.FmtPr), _defaultIndex, ValueFormatter.FormatValue(_power, _regressionModel.FmtPr), _defaultIndex, _header)
             _linesOnPage = 1
 
             'WRITE ONE LINE FOR EACH TERM OF THE MATRIX TEST TABLE
@@ -74,33 +74,33 @@ Namespace Reporting
                     Else
                         _termShare = 0
                     End If
-                    _bottomPadding = _regressionModel.Mdl.Terms(_termIndex).NumDF
-                    _termMeanSquare = _termSumSquares / _bottomPadding
+                    _termDF = _regressionModel.Mdl.Terms(_termIndex).NumDF
+                    _termMeanSquare = _termSumSquares / _termDF
                     ' Without a positive error mean square, F, probability and power are all set
                     ' to the missing marker.
                     If _regressionModel.MSError > 0 Then
-                        _rightPadding = _termMeanSquare / _regressionModel.MSError
-                        _leftPadding = 1 - NormalDistribution.FCdf(_rightPadding, _bottomPadding, _regressionModel.DFe)
+                        _termFRatio = _termMeanSquare / _regressionModel.MSError
+                        _termPValue = 1 - NormalDistribution.FCdf(_termFRatio, _termDF, _regressionModel.DFe)
                         If _regressionModel.DFe > 0 Then
-                            _fCritical = NormalDistribution.FInverse(1 - _regressionModel.AlphaTests, _bottomPadding, _regressionModel.DFe)
-                            _pValue = 1 - NormalDistribution.NoncentralFCdf(_fCritical, _bottomPadding, _regressionModel.DFe, _bottomPadding * _rightPadding)
+                            _fCritical = NormalDistribution.FInverse(1 - _regressionModel.AlphaTests, _termDF, _regressionModel.DFe)
+                            _power = 1 - NormalDistribution.NoncentralFCdf(_fCritical, _termDF, _regressionModel.DFe, _termDF * _termFRatio)
                         End If
                     Else
-                        _rightPadding = -1.7E+308
-                        _leftPadding = -1.7E+308
-                        _pValue = -1.7E+308
+                        _termFRatio = -1.7E+308
+                        _termPValue = -1.7E+308
+                        _power = -1.7E+308
                     End If
                     ' Cells are 1 to 8 and element 0 is not filled, which matches the count of 8
                     ' passed below.
                     ReDim _rowValues(8)
                     _rowValues(1) = _regressionModel.Mdl.Terms(_termIndex).NameCase
-                    _rowValues(2) = _bottomPadding
+                    _rowValues(2) = _termDF
                     _rowValues(3) = ValueFormatter.FormatValue(_termShare, _regressionModel.FmtCorr)
                     _rowValues(4) = ValueFormatter.FormatValue(_termSumSquares, _regressionModel.FmtMS)
                     _rowValues(5) = ValueFormatter.FormatValue(_termMeanSquare, _regressionModel.FmtMS)
-                    _rowValues(6) = ValueFormatter.FormatValue(_rightPadding, _regressionModel.FmtT)
-                    _rowValues(7) = ValueFormatter.FormatValue(_leftPadding, _regressionModel.FmtPr)
-                    _rowValues(8) = ValueFormatter.FormatValue(_pValue, _regressionModel.FmtPr)
+                    _rowValues(6) = ValueFormatter.FormatValue(_termFRatio, _regressionModel.FmtT)
+                    _rowValues(7) = ValueFormatter.FormatValue(_termPValue, _regressionModel.FmtPr)
+                    _rowValues(8) = ValueFormatter.FormatValue(_power, _regressionModel.FmtPr)
                     I = 8
                     ReportPrinter.WriteCellRow(I, _regressionModel.SkipChars, _rowValues, _defaultIndex, _header)
                     _linesOnPage += 1

@@ -10,38 +10,38 @@ Namespace Reporting
         Dim _panel As PanelFrm
         Dim _title As String
         Dim _cutoffValue As Double
-        Dim _maxX As Double
+        Dim _previousResidual As Double
         Dim _pageIndex As Integer
         Dim _xLabel As String
         Dim _clTypeLabel As String
         Dim _alphaCount As Integer
-        Dim _minY As Double
+        Dim _maxEigenvalueRatio As Double
         Dim _cumulativePercent As Double
-        Dim _scale As Double
-        Dim _fontName As String
+        Dim _eigenvalueSum As Double
+        Dim _significanceMark As String
         Dim _betaNote As String
-        Dim _marginLeft As Double
-        Dim _marginTop As Double
+        Dim _r2Change As Double
+        Dim _previousR2 As Double
         Dim _colIndex As Integer
-        Dim _lineWidth As Double
+        Dim _varianceTotal As Double
         Dim _rowCount As Integer
         Dim _firstRow As Integer
         Dim _lastRow As Integer
         Dim _firstColumn As Integer
         Dim _alphaLevel As Integer
         Dim _freqLabel As String
-        Dim _leftPadding As Double
-        Dim _rightPadding As Double
+        Dim _termPValue As Double
+        Dim _termFRatio As Double
         Dim _termMeanSquare As Double
-        Dim _bottomPadding As Double
+        Dim _termDF As Double
         Dim _termShare As Double
         Dim _termSumSquares As Double
         Dim _pointSize As Integer
         Dim _fCritical As Double
-        Dim _barSpacing As Double
-        Dim _meanValue As Double
-        Dim _pValue As Double
-        Dim _decimalPlaces As Integer
+        Dim _errorDF As Double
+        Dim _modelDF As Double
+        Dim _power As Double
+        Dim _bootstrapPictureCount As Integer
         Dim _pValueChange2 As Double
         Dim _fChange2 As Double
         Dim _pValueChange1 As Double
@@ -51,22 +51,22 @@ Namespace Reporting
         Dim _dfDenominator1 As Double
         Dim _dfNumerator1 As Double
         Dim _linesOnPage As Integer
-        Dim _sampleSize As Integer
+        Dim _reportVariant As Integer
         Dim _analysisMode As Integer
         Dim _iterationCount As Integer
         Dim _columnIndex As Integer
-        Dim _tolerance As Double
+        Dim _pressResidual As Double
         Dim _alphaIndex As Integer
-        Dim _responseCount As Integer
+        Dim _usedRow As Integer
         Dim _outlierCount As Integer
         Dim _residualCount As Integer
-        Dim _sumSquares As Double
+        Dim _dwPreviousResidual As Double
         Dim _meanSquare As Double
         Dim _fStatistic As Double
         Dim _criticalValue As Double
         Dim _confidence As Double
-        Dim _weight As Double
-        Dim _threshold As Double
+        Dim _dwNumerator As Double
+        Dim _dwDenominator As Double
         Dim _sectionIndex As Integer
         Dim _endIndex As Integer
         Dim _stepCount As Integer
@@ -75,8 +75,8 @@ Namespace Reporting
         Dim _outputPath As String
         Dim _unitLabel As String
         Dim _legendText As String
-        Dim _colorIndex As Integer
-        Dim _fontSize As Integer
+        Dim _pictureCount As Integer
+        Dim _yIndex As Integer
         Dim _rowHeight As Integer
         Dim _termIndex As Integer
         Dim _labelOffset As Integer
