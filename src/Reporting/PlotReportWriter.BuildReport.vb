@@ -38,10 +38,10 @@ ReDim SessionConfig.Factors(6)
 ' The first four dialog variables are required study columns and go into Factors(1) to Factors(4).
 SessionConfig.[End] = 4
 For _rowCursor = 1 To SessionConfig.[End]
-  Call CellWriter.ReadVariables(_axisSettings(_rowCursor).Values(0), 0, 0, _reservedWidth, _factors)
+  Call CellWriter.ReadVariables(_axisSettings(_rowCursor).Values(0), 0, 0, _variableCount, _factors)
   ' A zero width means the required variable was not selected, so the run stops with the message
   ' held in Prefix.
-  If _reservedWidth = 0 Then
+  If _variableCount = 0 Then
     SessionConfig.Prefix = StringTable.GetString(1124256)
     GoTo ShowMessage
   End If
@@ -50,9 +50,9 @@ For _rowCursor = 1 To SessionConfig.[End]
 Next _rowCursor
 
 'Optional Plotrow
-Call CellWriter.ReadVariables(_axisSettings(5).Values(0), 0, 0, _reservedWidth, _factors)
+Call CellWriter.ReadVariables(_axisSettings(5).Values(0), 0, 0, _variableCount, _factors)
 ' An optional plot row variable always takes slot 5 and raises End to 5.
-If _reservedWidth > 0 Then
+If _variableCount > 0 Then
   SessionConfig.Precision = 5
   SessionConfig.Factors(SessionConfig.Precision) = _
     _factors(1).Clone
@@ -61,8 +61,8 @@ If _reservedWidth > 0 Then
 End If
 
 'Optional Plot by factor
-Call CellWriter.ReadVariables(_axisSettings(6).Values(0), 0, 0, _reservedWidth, _factors)
-If _reservedWidth > 0 Then
+Call CellWriter.ReadVariables(_axisSettings(6).Values(0), 0, 0, _variableCount, _factors)
+If _variableCount > 0 Then
   _useFixedLayout = True 'used to be general_PLOTBY
   ' The plot-by factor goes in the next free slot, which is 5 without a plot row and 6 with one.
   ' Factors was sized to 6 so both fit.
@@ -131,7 +131,7 @@ End With
 
 Call ReportPrinter.ResetDocument(_headerFormat)
 
-_layoutFlag = 0   '// Help title set to 0 to show starting section in M8helpSList
+_sectionListIndex = 0   '// Help title set to 0 to show starting section in M8helpSList
 Call ScatterPlotReport2.LoadStudyTable(SessionConfig, _sectionItems)
 ' LoadStudyTable reports missing study data through Prefix. A non-empty Prefix stops the run
 ' before any risks are computed.
@@ -223,12 +223,12 @@ _headerFormat.FirstSectionTitle = 1
 _headerFormat.PictureSizeFlag = 1
 Call ReportPrinter.WritePictureSection(_metaFileIndex, _
   _sectionNames(2), 2, 2, 1, _metaFileNames, _
-  _layoutFlag, _sectionNames, _
+  _sectionListIndex, _sectionNames, _
   _rulerSpecs, _sectionLists, _headerFormat)
 'make sure plots can be returned to the calling table
 Call WriteScatterPlot()
 ' Section slots are reserved only after the last plot is written.
-Call ReportPrinter.ReserveSectionSlots(0, _layoutFlag, _
+Call ReportPrinter.ReserveSectionSlots(0, _sectionListIndex, _
     _sectionLists, _sectionNames)
 _panelForm.WriteProcSettingsReport(1, _headerFormat)
   

@@ -13,7 +13,7 @@ Partial Friend NotInheritable Class PlotReportWriter
         If _outputFileName = "" Then Exit Sub
         Dim names() As String = {"", _outputFileName}
         _headerFormat.FirstSectionTitle = 1
-        ReportPrinter.WritePictureSection(1, _sectionNames(2), "", "", 2, 2, 1, names, _layoutFlag, _sectionNames, _rulerSpecs, _sectionLists, _headerFormat)
+        ReportPrinter.WritePictureSection(1, _sectionNames(2), "", "", 2, 2, 1, names, _sectionListIndex, _sectionNames, _rulerSpecs, _sectionLists, _headerFormat)
     End Sub
 
 End Class

@@ -30,7 +30,7 @@ Partial Friend NotInheritable Class PlotReportWriter
                     ReportPrinter.ApplyTabStops(_rulerSpecs(1), _headerFormat)
                     ReportPrinter.ApplyFormatting(_headerFormat, 1, 1)
                     ReportPrinter.WriteSectionTitle(StringTable.GetString(873092) & SessionConfig.Note, 0, _headerFormat) 'Coloca el título
-                    ReportPrinter.AddSectionEntry(32, 32, _layoutFlag, _sectionLists)
+                    ReportPrinter.AddSectionEntry(32, 32, _sectionListIndex, _sectionLists)
                     ReportPrinter.WriteBlankLine(_headerFormat)
                     ReportPrinter.SetRulerSixTabStops(_rulerSpecs(2), 7, 0.5, 1.4, 3.5, 4.3, 5.1, 5.9, 6.8, 0, 0, 1, 1, 1, 1, 1)
                     ReportPrinter.ApplyTabStops(_rulerSpecs(2), _headerFormat)

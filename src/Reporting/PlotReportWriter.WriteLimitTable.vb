@@ -37,17 +37,17 @@ Partial Friend NotInheritable Class PlotReportWriter
                             _firstRowLabel = StringTable.GetString(1113344)
                             _secondRowLabel = StringTable.GetString(824648)
                             ReportPrinter.WriteSectionTitle(StringTable.GetString(873290) & SessionConfig.Note, 0, _headerFormat)
-                            ReportPrinter.AddSectionEntry(36, 36, _layoutFlag, _sectionLists)
+                            ReportPrinter.AddSectionEntry(36, 36, _sectionListIndex, _sectionLists)
                         Case 2
                             _firstRowLabel = StringTable.GetString(884549)
                             _secondRowLabel = StringTable.GetString(824648)
                             ReportPrinter.WriteSectionTitle(StringTable.GetString(873341) & SessionConfig.Note, 0, _headerFormat)
-                            ReportPrinter.AddSectionEntry(37, 37, _layoutFlag, _sectionLists)
+                            ReportPrinter.AddSectionEntry(37, 37, _sectionListIndex, _sectionLists)
                         Case Else
                             _firstRowLabel = StringTable.GetString(884549)
                             _secondRowLabel = StringTable.GetString(808044)
                             ReportPrinter.WriteSectionTitle(StringTable.GetString(873392) & SessionConfig.Note, 0, _headerFormat)
-                            ReportPrinter.AddSectionEntry(38, 38, _layoutFlag, _sectionLists)
+                            ReportPrinter.AddSectionEntry(38, 38, _sectionListIndex, _sectionLists)
                     End Select
                     ' There are seven tab stops, one per column, matching _rowValues(1) through
                     ' _rowValues(7).

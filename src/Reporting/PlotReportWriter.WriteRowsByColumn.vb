@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class PlotReportWriter
                         ReportPrinter.ApplyTabStops(_rulerSpecs(1), _headerFormat)
                         ReportPrinter.ApplyFormatting(_headerFormat, 1, 1)
                         ReportPrinter.WriteSectionTitle(StringTable.GetString(1125532), 0, _headerFormat)
-                        ReportPrinter.AddSectionEntry(33, 33, _layoutFlag, _sectionLists)
+                        ReportPrinter.AddSectionEntry(33, 33, _sectionListIndex, _sectionLists)
                         ReportPrinter.WriteBlankLine(_headerFormat)
                         ReportPrinter.SetRulerSixTabStops(_rulerSpecs(2), 7, 0.5, 1.75, 3.75, 4.35, 5.2, 5.75, 6.75, 0, 0, 1, 1, 1, 1, 1)
                         ReportPrinter.ApplyTabStops(_rulerSpecs(2), _headerFormat)

@@ -30,10 +30,10 @@ Partial Friend NotInheritable Class PlotReportWriter
                         ' Controls or Negatives data and the closing note.
                         If _isPooledMode = 0 Then
                             ReportPrinter.WriteSectionTitle(StringTable.GetString(873170), 0, _headerFormat)
-                            ReportPrinter.AddSectionEntry(34, 34, _layoutFlag, _sectionLists)
+                            ReportPrinter.AddSectionEntry(34, 34, _sectionListIndex, _sectionLists)
                         Else
                             ReportPrinter.WriteSectionTitle(StringTable.GetString(873233), 0, _headerFormat)
-                            ReportPrinter.AddSectionEntry(35, 35, _layoutFlag, _sectionLists)
+                            ReportPrinter.AddSectionEntry(35, 35, _sectionListIndex, _sectionLists)
                         End If
                         ReportPrinter.WriteBlankLine(_headerFormat)
                         ReportPrinter.SetRulerSixTabStops(_rulerSpecs(2), 7, 0.5, 1.75, 3.75, 4.35, 5.2, 5.75, 6.75, 0, 0, 1, 1, 1, 1, 1)

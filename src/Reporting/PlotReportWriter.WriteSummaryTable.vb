@@ -12,7 +12,7 @@ Namespace Reporting
             _headerFormat.FirstSectionTitle = 1
             ReportPrinter.WriteSectionTitle(StringTable.GetString(857271), 0, _headerFormat)
 
-            ReportPrinter.AddSectionEntry(31, 31, _layoutFlag, _sectionLists)
+            ReportPrinter.AddSectionEntry(31, 31, _sectionListIndex, _sectionLists)
             ReportPrinter.WriteBlankLine(_headerFormat)
 
             ReportPrinter.SetRulerSixTabStops(_rulerSpecs(2), 7L, 0.5, 2.9, 4.2, 5.7, 5.6, 5.9, 6.8, 0, 0, 0, 0, 0, 1, 1)

@@ -42,7 +42,7 @@ Partial NotInheritable Class PlotReportWriter
     Private _annotations() As ModelTypes2.ProbeRecord
     Private _sectionItems() As ModelTypes2.ChipResult
 
-    Private _reservedWidth As Integer
+    Private _variableCount As Integer
     Private _metaFileIndex As Integer
 
     Private _axisSettings() As ReportTypes.CellRecord
@@ -57,7 +57,7 @@ Partial NotInheritable Class PlotReportWriter
     ''' </summary>
     Private _rulerSpecs(3) As ReportTypes.RulerType
     Private _scatterSpecIndex As Integer
-    Private _layoutFlag As Integer
+    Private _sectionListIndex As Integer
     ''' <summary>
     ''' Two section lists, at indices 0 and 1; the declared bound is the last index, not the count.
     ''' </summary>
