@@ -19,7 +19,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
         ReDim _crossProducts(_matrixRows, _matrixColumns)
         ReDim _columnSums(_matrixRows, _matrixColumns)
         ReDim _rowSums(_matrixRows, _matrixColumns)
-        ReDim Eigenvalues(_inputSize)
+        ReDim _recordValues(_inputSize)
 
         'Compute sums and counts
         For _pairCounter = 1 To _pairLimit
@@ -33,20 +33,20 @@ Partial Friend NotInheritable Class DistanceAnalysis
                 ReDim MissingFlags(_inputSize)
                 _missingCount = 0
                 For _rowCursor = 1 To _inputSize
-                    Eigenvalues(_rowCursor) = CDbl(ExtraObjects(_valueItems(_rowCursor).VarNo))
+                    _recordValues(_rowCursor) = CDbl(ExtraObjects(_valueItems(_rowCursor).VarNo))
                     ' An exact match against -1.7E+308 marks a value as missing.
-                    If Eigenvalues(_rowCursor) = -1.7E+308 Then MissingFlags(_rowCursor) = 1
+                    If _recordValues(_rowCursor) = -1.7E+308 Then MissingFlags(_rowCursor) = 1
                 Next _rowCursor
                 For _outerIndex = 1 To _inputSize
                     For _innerIndex = _outerIndex To _inputSize
-                        MatrixPrinter.MapToBlockIndex(_innerIndex, _outerIndex, BottomMargin, ColumnPosition)
+                        MatrixPrinter.MapToBlockIndex(_innerIndex, _outerIndex, _blockIndex, _blockOffset)
                         ' A row counts for a pair only when both of its values are present. Each
                         ' pair therefore gets its own count and means, and a variable's mean can
                         ' differ from one pair to another.
                         If MissingFlags(_outerIndex) + MissingFlags(_innerIndex) = 0 Then
-                            _crossProducts(BottomMargin, ColumnPosition) += Eigenvalues(_outerIndex)
-                            _crossProductsB(BottomMargin, ColumnPosition) += Eigenvalues(_innerIndex)
-                            _pairCounts(BottomMargin, ColumnPosition) += 1
+                            _crossProducts(_blockIndex, _blockOffset) += _recordValues(_outerIndex)
+                            _crossProductsB(_blockIndex, _blockOffset) += _recordValues(_innerIndex)
+                            _pairCounts(_blockIndex, _blockOffset) += 1
                         End If
                     Next _innerIndex
                 Next _outerIndex
@@ -57,12 +57,12 @@ Partial Friend NotInheritable Class DistanceAnalysis
 
         For _outerIndex = 1 To _inputSize
             For _innerIndex = _outerIndex To _inputSize
-                MatrixPrinter.MapToBlockIndex(_innerIndex, _outerIndex, BottomMargin, ColumnPosition)
+                MatrixPrinter.MapToBlockIndex(_innerIndex, _outerIndex, _blockIndex, _blockOffset)
                 ' A pair with no complete rows keeps zero sums, so no division by zero happens
                 ' here.
-                If _pairCounts(BottomMargin, ColumnPosition) > 0 Then
-                    _crossProducts(BottomMargin, ColumnPosition) = _crossProducts(BottomMargin, ColumnPosition) / _pairCounts(BottomMargin, ColumnPosition)
-                    _crossProductsB(BottomMargin, ColumnPosition) = _crossProductsB(BottomMargin, ColumnPosition) / _pairCounts(BottomMargin, ColumnPosition)
+                If _pairCounts(_blockIndex, _blockOffset) > 0 Then
+                    _crossProducts(_blockIndex, _blockOffset) = _crossProducts(_blockIndex, _blockOffset) / _pairCounts(_blockIndex, _blockOffset)
+                    _crossProductsB(_blockIndex, _blockOffset) = _crossProductsB(_blockIndex, _blockOffset) / _pairCounts(_blockIndex, _blockOffset)
                 End If
             Next _innerIndex
         Next _outerIndex
@@ -79,21 +79,21 @@ Partial Friend NotInheritable Class DistanceAnalysis
                 ReDim MissingFlags(_inputSize)
                 _missingCount = 0
                 For _rowCursor = 1 To _inputSize
-                    Eigenvalues(_rowCursor) = CDbl(ExtraObjects(_valueItems(_rowCursor).VarNo))
-                    If Eigenvalues(_rowCursor) = -1.7E+308 Then MissingFlags(_rowCursor) = 1
+                    _recordValues(_rowCursor) = CDbl(ExtraObjects(_valueItems(_rowCursor).VarNo))
+                    If _recordValues(_rowCursor) = -1.7E+308 Then MissingFlags(_rowCursor) = 1
                 Next _rowCursor
                 For _outerIndex = 1 To _inputSize
                     For _innerIndex = _outerIndex To _inputSize
-                        MatrixPrinter.MapToBlockIndex(_innerIndex, _outerIndex, BottomMargin, ColumnPosition)
+                        MatrixPrinter.MapToBlockIndex(_innerIndex, _outerIndex, _blockIndex, _blockOffset)
                         If MissingFlags(_outerIndex) + MissingFlags(_innerIndex) = 0 Then
 
                             'This is the numerically stable version that reduces round-off error
 
-                            _deltaX = Eigenvalues(_outerIndex) - _crossProducts(BottomMargin, ColumnPosition)
-                            _deltaY = Eigenvalues(_innerIndex) - _crossProductsB(BottomMargin, ColumnPosition)
-                            _columnSums(BottomMargin, ColumnPosition) += _deltaX * _deltaX
-                            _rowSums(BottomMargin, ColumnPosition) += _deltaY * _deltaY
-                            _weightMatrix(BottomMargin, ColumnPosition) += _deltaX * _deltaY
+                            _deltaX = _recordValues(_outerIndex) - _crossProducts(_blockIndex, _blockOffset)
+                            _deltaY = _recordValues(_innerIndex) - _crossProductsB(_blockIndex, _blockOffset)
+                            _columnSums(_blockIndex, _blockOffset) += _deltaX * _deltaX
+                            _rowSums(_blockIndex, _blockOffset) += _deltaY * _deltaY
+                            _weightMatrix(_blockIndex, _blockOffset) += _deltaX * _deltaY
                         End If
                     Next _innerIndex
                 Next _outerIndex
@@ -102,14 +102,14 @@ Partial Friend NotInheritable Class DistanceAnalysis
 
         For _outerIndex = 1 To _inputSize
             For _innerIndex = _outerIndex To _inputSize
-                MatrixPrinter.MapToBlockIndex(_innerIndex, _outerIndex, BottomMargin, ColumnPosition)
-                _columnNorm = _columnSums(BottomMargin, ColumnPosition)
-                _rowNorm = _rowSums(BottomMargin, ColumnPosition)
+                MatrixPrinter.MapToBlockIndex(_innerIndex, _outerIndex, _blockIndex, _blockOffset)
+                _columnNorm = _columnSums(_blockIndex, _blockOffset)
+                _rowNorm = _rowSums(_blockIndex, _blockOffset)
                 ' Only pairs whose product of squared-deviation sums exceeds _minCorrelation are
                 ' scaled. This keeps near-zero variances out of the square root divisor; other
                 ' entries stay unscaled.
                 If _columnNorm * _rowNorm > _minCorrelation Then
-                    _weightMatrix(BottomMargin, ColumnPosition) = _weightMatrix(BottomMargin, ColumnPosition) / System.Math.Sqrt(_columnNorm * _rowNorm)
+                    _weightMatrix(_blockIndex, _blockOffset) = _weightMatrix(_blockIndex, _blockOffset) / System.Math.Sqrt(_columnNorm * _rowNorm)
                 End If
             Next _innerIndex
         Next _outerIndex

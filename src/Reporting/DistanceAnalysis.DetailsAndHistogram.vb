@@ -38,7 +38,7 @@ Namespace Reporting
 			ReportSettings.PageLayout.OutputWidth = 8 + ScaleMin
 			_progressTicks = 0
 
-			_progressValue = 0 'clear this out
+			_cumulativePercent = 0 'clear this out
 			_heWriter.FirstSectionTitle = 1
 
 			' Only pairs with row < column are visited, so each unordered pair is listed once.

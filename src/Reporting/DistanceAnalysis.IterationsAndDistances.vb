@@ -17,7 +17,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
             ComputeNorms()
 
             ' Zero columns gives 0 instead of a division by zero.
-            If _dataColumns > 0 Then ScaleMax = 100.0 * _dataRows / _dataColumns Else ScaleMax = 0
+            If _comparedCount > 0 Then ScaleMax = 100.0 * _ascendingCount / _comparedCount Else ScaleMax = 0
             If _normalizer > 0 Then EstimateA = _stressNumerator / _normalizer Else EstimateA = 0
             InitializeScaling()
 
@@ -51,14 +51,14 @@ Partial Friend NotInheritable Class DistanceAnalysis
 
             ' Must run before EstimateA is overwritten on the next line, or the change would
             ' always be 0.
-            _residualSquare = Math.Abs(EstimateA - _nextStress)
+            _stressChange = Math.Abs(EstimateA - _nextStress)
             EstimateA = _nextStress
             If EstimateA <= MeanError Then
                 _exitCode = 3
                 Exit Do
             End If
 
-            If _residualSquare <= AlphaLevel Then
+            If _stressChange <= AlphaLevel Then
                 _exitCode = 4
                 Exit Do
             End If
@@ -133,9 +133,9 @@ Partial Friend NotInheritable Class DistanceAnalysis
 
         ComputeBounds()
 
-        _itemScores = New Double(_itemCount) {}
+        _dimensionErrors = New Double(_itemCount) {}
         LabelCount = 1
-        ' Pass k stores in _itemScores(k) the squared error of distances rebuilt from the first k
+        ' Pass k stores in _dimensionErrors(k) the squared error of distances rebuilt from the first k
         ' dimensions.
         For _dimensionCursor = 1 To _itemCount
             UpdateDistances()
@@ -155,15 +155,15 @@ Partial Friend NotInheritable Class DistanceAnalysis
     End Sub
 
     Private Sub ComputeBounds()
-        _observedValues = New Double(_itemCount) {}
-        _fittedValues = New Double(_itemCount) {}
+        _columnMinimums = New Double(_itemCount) {}
+        _columnMaximums = New Double(_itemCount) {}
         ' Start values near the Double limits so the first comparison always replaces them.
         _tolerance = 1.7E+308
         _sumSquaresRaw = 0
         For _rowCursor = 1 To _itemCount
             _sumSquaresRaw = _sumSquaresRaw + Math.Abs(_eigenValues(_rowCursor))
-            _observedValues(_rowCursor) = _tolerance
-            _fittedValues(_rowCursor) = -1.7E+308
+            _columnMinimums(_rowCursor) = _tolerance
+            _columnMaximums(_rowCursor) = -1.7E+308
         Next _rowCursor
         ProgressReporter.DoEvents()
 
@@ -172,11 +172,11 @@ Partial Friend NotInheritable Class DistanceAnalysis
                 ' Coordinates are stored transposed: row is dimension, column is item. Abs avoids
                 ' NaN from negative eigenvalues of non-Euclidean distances.
                 _coordinates(_rowCursor, _columnCursor) = _eigenVectors(_columnCursor, _rowCursor) * Math.Sqrt(Math.Abs(_eigenValues(_rowCursor)))
-                If _eigenVectors(_rowCursor, _columnCursor) < _observedValues(_columnCursor) Then
-                    _observedValues(_columnCursor) = _eigenVectors(_rowCursor, _columnCursor)
+                If _eigenVectors(_rowCursor, _columnCursor) < _columnMinimums(_columnCursor) Then
+                    _columnMinimums(_columnCursor) = _eigenVectors(_rowCursor, _columnCursor)
                 End If
-                If _eigenVectors(_rowCursor, _columnCursor) > _fittedValues(_columnCursor) Then
-                    _fittedValues(_columnCursor) = _eigenVectors(_rowCursor, _columnCursor)
+                If _eigenVectors(_rowCursor, _columnCursor) > _columnMaximums(_columnCursor) Then
+                    _columnMaximums(_columnCursor) = _eigenVectors(_rowCursor, _columnCursor)
                 End If
             Next _columnCursor
         Next _rowCursor
@@ -189,15 +189,15 @@ Partial Friend NotInheritable Class DistanceAnalysis
         For _rowCursor = 1 To _itemCount - 1
             For _columnCursor = _rowCursor + 1 To _itemCount
                 _pairCounter = _pairCounter + 1
-                Correlation = 0
+                _squaredDistance = 0
                 For _runCount = 1 To _dimensionCursor
-                    ScaleFactor = _eigenVectors(_rowCursor, _runCount) - _eigenVectors(_columnCursor, _runCount)
-                    Correlation = Correlation + ScaleFactor * ScaleFactor * _eigenValues(_runCount)
+                    _vectorDifference = _eigenVectors(_rowCursor, _runCount) - _eigenVectors(_columnCursor, _runCount)
+                    _squaredDistance = _squaredDistance + _vectorDifference * _vectorDifference * _eigenValues(_runCount)
                 Next _runCount
                 ' Abs keeps the root defined when negative eigenvalues make the sum negative.
-                _expectedDistances(_pairCounter) = Math.Sqrt(Math.Abs(Correlation))
+                _expectedDistances(_pairCounter) = Math.Sqrt(Math.Abs(_squaredDistance))
                 If LabelCount = 1 Then
-                    _itemScores(_dimensionCursor) = _itemScores(_dimensionCursor) + (_expectedDistances(_pairCounter) - _pairDistances(_pairCounter)) * (_expectedDistances(_pairCounter) - _pairDistances(_pairCounter))
+                    _dimensionErrors(_dimensionCursor) = _dimensionErrors(_dimensionCursor) + (_expectedDistances(_pairCounter) - _pairDistances(_pairCounter)) * (_expectedDistances(_pairCounter) - _pairDistances(_pairCounter))
                 End If
             Next _columnCursor
         Next _rowCursor

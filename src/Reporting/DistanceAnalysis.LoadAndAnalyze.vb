@@ -25,18 +25,18 @@ Namespace Reporting
 			Else
 				_zeroIndex = 2
 			End If
-			_tableColumns = CInt(_fileItems(17).Values(0))
-			_upperBound = CInt(_fileItems(18).Values(0))
-			_pageCount = CInt(_fileItems(19).Values(0))
-			_tableRows = CInt(_fileItems(20).Values(0))
+			_writePrimaryTable = CInt(_fileItems(17).Values(0))
+			_writeSectionTable = CInt(_fileItems(18).Values(0))
+			_writeSummary = CInt(_fileItems(19).Values(0))
+			_writeDetails = CInt(_fileItems(20).Values(0))
 			_dimensionLimit = CInt(_fileItems(16).Values(0))
-			_lowerBound = CInt(_fileItems(21).Values(0))
-			_pageIndex = CInt(_fileItems(22).Values(0))
+			_writePlot = CInt(_fileItems(21).Values(0))
+			_writeSecondPlot = CInt(_fileItems(22).Values(0))
 			RowCount = CInt(_fileItems(2).Values(0))
 			_plotMode = CInt(_fileItems(3).Values(0))
 			' The analysis needs at least one selected variable. With none, message 37 is shown.
 			CellWriter.ReadVariables(_fileItems(1).Values(0), 0, 0, _inputSize, _selectedFactors)
-			CellWriter.ReadVariables(_fileItems(23).Values(0), 0, 0, _scoreSum, _factors)
+			CellWriter.ReadVariables(_fileItems(23).Values(0), 0, 0, _factorCount, _factors)
 			If _inputSize < 1 Then
 				_errorMessage = _messages(37)
 				GoTo ShowError
@@ -101,17 +101,17 @@ Namespace Reporting
 					_useColumnMode = 0
 					CenterDistances()
 					ProgressReporter.DoEvents()
-					If _tableColumns <> 0 Then
+					If _writePrimaryTable <> 0 Then
 						BuildPrimaryTable()
 					End If
 
 					ProgressReporter.DoEvents()
-					If _pageCount <> 0 Then
+					If _writeSummary <> 0 Then
 						WriteSummary()
 					End If
 
 					ProgressReporter.DoEvents()
-					If _upperBound <> 0 Then
+					If _writeSectionTable <> 0 Then
 						BuildSectionTable()
 					End If
 
@@ -119,13 +119,13 @@ Namespace Reporting
 					SortIndices()
 
 					ProgressReporter.DoEvents()
-					If _tableRows <> 0 Then
+					If _writeDetails <> 0 Then
 						WriteDetails()
 					End If
 
-					If _lowerBound <> 0 Then
-						_fontSize = 34
-						GridDivisions = 35
+					If _writePlot <> 0 Then
+						_plotItemIndex = 34
+						_editItemIndex = 35
 						ClusterContent()
 						ProgressReporter.DoEvents()
 						WritePlots()
@@ -135,39 +135,39 @@ Namespace Reporting
 
 					RunOrdination()
 					ProgressReporter.DoEvents()
-					If _tableColumns <> 0 Then
+					If _writePrimaryTable <> 0 Then
 						If _randomStart = 1 Then
 							BuildPrimaryTable()
 						End If
 					End If
 
-					If _pageCount <> 0 Then
+					If _writeSummary <> 0 Then
 						WriteHistogram()
 					End If
 
 					ProgressReporter.DoEvents()
-					If _upperBound <> 0 Then
+					If _writeSectionTable <> 0 Then
 						BuildSectionTable()
 					End If
 
 					ProgressReporter.DoEvents()
-					If _tableRows <> 0 Then
+					If _writeDetails <> 0 Then
 						WriteDetails()
 					End If
 
 					ProgressReporter.DoEvents()
-					If _lowerBound <> 0 Then
-						_fontSize = 34
-						GridDivisions = 35
+					If _writePlot <> 0 Then
+						_plotItemIndex = 34
+						_editItemIndex = 35
 						TabIndex = 0
 						ClusterContent()
 						ProgressReporter.DoEvents()
 					End If
 					' The second plot uses its own font, grid and tab settings. It is set after
 					' the first plot so it does not overwrite the first plot's values.
-					If _pageIndex <> 0 Then
-						_fontSize = 38
-						GridDivisions = 39
+					If _writeSecondPlot <> 0 Then
+						_plotItemIndex = 38
+						_editItemIndex = 39
 						TabIndex = 1
 						CheckPrintX()
 					End If

@@ -130,13 +130,13 @@ Partial Friend NotInheritable Class DistanceAnalysis
         SelectedIndex = SelectedIndex + 1
         _clusterSum = 0.0
         For _rowCursor = 1 To _dimensionCursor
-            LowerLimit = 0.0
+            _columnMean = 0.0
             For _columnCursor = 1 To _itemCount
-                LowerLimit = LowerLimit + _coordinates(_rowCursor, _columnCursor)
+                _columnMean = _columnMean + _coordinates(_rowCursor, _columnCursor)
             Next
-            LowerLimit = LowerLimit / _itemCount
+            _columnMean = _columnMean / _itemCount
             For _columnCursor = 1 To _itemCount
-                _coordinates(_rowCursor, _columnCursor) = _coordinates(_rowCursor, _columnCursor) - LowerLimit
+                _coordinates(_rowCursor, _columnCursor) = _coordinates(_rowCursor, _columnCursor) - _columnMean
                 _clusterSum = _clusterSum + _coordinates(_rowCursor, _columnCursor) * _coordinates(_rowCursor, _columnCursor)
             Next
         Next
@@ -163,29 +163,29 @@ Partial Friend NotInheritable Class DistanceAnalysis
     '***************************************************************************************************
     '
     Private Sub ComputeConfigurationDistances()
-        _dataRows = 0
-        _dataColumns = 0
+        _ascendingCount = 0
+        _comparedCount = 0
         For _columnCursor = 1 To SignificantDigits
             ' Distances are taken in the sorted order of the input distances, so neighbours here
             ' can be compared for monotonicity.
             _pairRow = _pairRowIndices(_sortOrder(_columnCursor))
-            TopMargin = _pairColumnIndices(_sortOrder(_columnCursor))
-            Spacing = 0.0
+            _pairColumnItem = _pairColumnIndices(_sortOrder(_columnCursor))
+            _fittedDistance = 0.0
             '
             For _rowCursor = 1 To _dimensionCursor
-                _diff = _coordinates(_rowCursor, _pairRow) - _coordinates(_rowCursor, TopMargin)
-                Spacing = Spacing + (_diff * _diff)
+                _diff = _coordinates(_rowCursor, _pairRow) - _coordinates(_rowCursor, _pairColumnItem)
+                _fittedDistance = _fittedDistance + (_diff * _diff)
             Next
             '
-            Spacing = System.Math.Sqrt(Spacing)
+            _fittedDistance = System.Math.Sqrt(_fittedDistance)
             ' _rowWeights is sized in RunOrdination, so that must run first.
-            _rowWeights(_columnCursor) = Spacing
+            _rowWeights(_columnCursor) = _fittedDistance
 
             If _columnCursor <= 1 Then Continue For
             '
-            If _rowWeights(_columnCursor) >= _rowWeights(_columnCursor - 1) Then _dataRows = _dataRows + 1
+            If _rowWeights(_columnCursor) >= _rowWeights(_columnCursor - 1) Then _ascendingCount = _ascendingCount + 1
             ' This counts comparisons, which is SignificantDigits - 1 at the end.
-            _dataColumns = _dataColumns + 1
+            _comparedCount = _comparedCount + 1
         Next
     End Sub
 End Class

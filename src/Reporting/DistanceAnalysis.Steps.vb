@@ -33,7 +33,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
 
     ''' <summary>
     ''' The map of the items on the first two dimensions (on the first alone, against the item
-    ''' number, when only one is kept), with the plot settings of rows _fontSize and GridDivisions.
+    ''' number, when only one is kept), with the plot settings of rows _plotItemIndex and _editItemIndex.
     ''' </summary>
     Private Sub ClusterContent()
         Dim x(_itemCount) As Double, y(_itemCount) As Double
@@ -47,7 +47,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
 
     ''' <summary>
     ''' The fit of the scaling: each pair's fitted distance against its input distance, with the
-    ''' plot settings of rows _fontSize and GridDivisions.
+    ''' plot settings of rows _plotItemIndex and _editItemIndex.
     ''' </summary>
     Private Sub CheckPrintX()
         Dim pairs As Integer = _itemCount * (_itemCount - 1) \ 2
@@ -72,11 +72,11 @@ Partial Friend NotInheritable Class DistanceAnalysis
         Dim data(count) As ScatterPlots.PlotArrayType
         If count < 1 Then Exit Sub
         sp.Formtype = FENBEFEN.Enums._FormType.ScatPlotFrm1
-        sp.EditInteractive = CInt(_fileItems(GridDivisions).ParagraphValues(0))
-        sp.PlotSubType = _fileItems(_fontSize).PlotSubType
-        sp.ShowRadiusPct = _fileItems(_fontSize).ShowRadiusPct
-        sp.ShowAlpha = _fileItems(_fontSize).ShowAlpha
-        sp.ShowNoInt = _fileItems(_fontSize).ShowNoInt
+        sp.EditInteractive = CInt(_fileItems(_editItemIndex).ParagraphValues(0))
+        sp.PlotSubType = _fileItems(_plotItemIndex).PlotSubType
+        sp.ShowRadiusPct = _fileItems(_plotItemIndex).ShowRadiusPct
+        sp.ShowAlpha = _fileItems(_plotItemIndex).ShowAlpha
+        sp.ShowNoInt = _fileItems(_plotItemIndex).ShowNoInt
         sp.NumGroups = 1
         ReDim sp.GroupName(1)
         sp.GroupName(1) = title
@@ -99,7 +99,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
                 .F = 1.0#
             End With
         Next row
-        PlotWriter2.WritePlot(sp, data, _plotCount, _plotNames, _fileItems(_fontSize).ParagraphValues(0), _panel)
+        PlotWriter2.WritePlot(sp, data, _plotCount, _plotNames, _fileItems(_plotItemIndex).ParagraphValues(0), _panel)
     End Sub
 
     ''' <summary>Places the plots drawn so far in the report.</summary>

@@ -13,7 +13,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
         ReportSettings.PageLayout.OutputWidth = 7 + _itemCount
 
         _progressTicks = 0
-        _progressValue = 0.0# 'initialize total
+        _cumulativePercent = 0.0# 'initialize total
         _heWriter.FirstSectionTitle = 1
 
         For _rowCursor = 1 To _itemCount
@@ -24,21 +24,21 @@ Partial Friend NotInheritable Class DistanceAnalysis
             _progressTicks += 1
             ' Abs keeps the percentage, and so the bar length, from going negative: an eigenvalue
             ' of -3 against a total of 12 gives 25.
-            Threshold = System.Math.Abs(_eigenValues(_rowCursor)) / _sumSquaresRaw * 100.0
-            _progressValue = _progressValue + Threshold
+            _percentOfTotal = System.Math.Abs(_eigenValues(_rowCursor)) / _sumSquaresRaw * 100.0
+            _cumulativePercent = _cumulativePercent + _percentOfTotal
             ' Integer assignment rounds to the nearest value, ties to even, so there is one bar
             ' character per two percent: 37.3 gives 19 characters and 5.0 gives 2.
-            _pairLimitB = Threshold / 2
-            _outputFile = Trim(_rowCursor)
+            _pairLimitB = _percentOfTotal / 2
+            _dimensionLabel = Trim(_rowCursor)
             If _rowCursor = _stepCursor Then
-                _outputFile = _outputFile & StringTable.GetString(50054) & _messages(14)
+                _dimensionLabel = _dimensionLabel & StringTable.GetString(50054) & _messages(14)
             End If
             If _pairLimitB > 0 Then
                 _reportTitle = StringTable.GetString(233995) & New String("I"c, _pairLimitB)
             Else
                 _reportTitle = StringTable.GetString(233995)
             End If
-            ReportPrinter.WriteRow(_outputFile, 0, ValueFormatter.FormatValue(_eigenValues(_rowCursor), StringTable.GetString(894086)), _zeroIndex, ValueFormatter.FormatValue(Threshold, StringTable.GetString(894086)), _zeroIndex, ValueFormatter.FormatValue(_progressValue, StringTable.GetString(894086)), _zeroIndex, _reportTitle, 0, _heWriter)
+            ReportPrinter.WriteRow(_dimensionLabel, 0, ValueFormatter.FormatValue(_eigenValues(_rowCursor), StringTable.GetString(894086)), _zeroIndex, ValueFormatter.FormatValue(_percentOfTotal, StringTable.GetString(894086)), _zeroIndex, ValueFormatter.FormatValue(_cumulativePercent, StringTable.GetString(894086)), _zeroIndex, _reportTitle, 0, _heWriter)
 
             ' Break only when the page is full and rows remain, so no header lands on an empty
             ' last page; resetting the counter makes the next row redraw the header.
@@ -167,7 +167,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
         ReportSettings.PageLayout.OutputWidth = 9 + LastRow
 
         _progressTicks = 0
-        _progressValue = 0.0#  'initialize total
+        _cumulativePercent = 0.0#  'initialize total
         _heWriter.FirstSectionTitle = 1
         ' One row per level up to _maxLevels, not one per item.
         For _rowCursor = 1 To _maxLevels
@@ -179,14 +179,14 @@ Partial Friend NotInheritable Class DistanceAnalysis
             If _sumOfSquares > 0.0# Then
                 ' Square root of the score's share of _sumOfSquares: a score of 4 against 16 gives
                 ' 0.5. A zero total prints 0 instead of dividing.
-                _percentChange = System.Math.Sqrt(System.Math.Abs(_itemScores(_rowCursor) / _sumOfSquares))
+                _percentChange = System.Math.Sqrt(System.Math.Abs(_dimensionErrors(_rowCursor) / _sumOfSquares))
             Else
                 _percentChange = 0.0#
             End If
             If _maxStress > 0.0# Then
                 ' Fit is the share of _maxStress the score leaves unused, clamped at zero and then
                 ' scaled to a percentage: a score of 2 against 8 gives 75.
-                _percentFit = 1.0# - (_itemScores(_rowCursor) / _maxStress)
+                _percentFit = 1.0# - (_dimensionErrors(_rowCursor) / _maxStress)
                 If _percentFit < 0.0# Then
                     _percentFit = 0.0# 'Shouldn't happen but just in case
                 End If
@@ -195,7 +195,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
                 _percentFit = 1.0# 'Shouldn't happen but just in case
             End If
             _percentFit = 100.0# * _percentFit
-            ReportPrinter.WriteCells(CStr(_rowCursor), 0, ValueFormatter.FormatValue(_itemScores(_rowCursor), StringTable.GetString(892374)), _zeroIndex, ValueFormatter.FormatValue(_percentChange, StringTable.GetString(892374)), _zeroIndex, ValueFormatter.FormatValue(_percentFit, StringTable.GetString(894086)), _zeroIndex, _heWriter)
+            ReportPrinter.WriteCells(CStr(_rowCursor), 0, ValueFormatter.FormatValue(_dimensionErrors(_rowCursor), StringTable.GetString(892374)), _zeroIndex, ValueFormatter.FormatValue(_percentChange, StringTable.GetString(892374)), _zeroIndex, ValueFormatter.FormatValue(_percentFit, StringTable.GetString(894086)), _zeroIndex, _heWriter)
 
             If _progressTicks = ReportSettings.PageLayout.PageLimit And _rowCursor < _maxLevels Then
                 _progressTicks = 0

@@ -31,19 +31,19 @@ Partial Friend NotInheritable Class DistanceAnalysis
     Private _sortedIndices() As Integer
     Private _savedWeights() As Double
     Private _residual As Double
-    Private _residualSquare As Double
+    Private _stressChange As Double
     Private _pairDistances() As Double
     Private _expectedValue As Double
-    Private Correlation As Double
+    Private _squaredDistance As Double
     Private _expectedDistances() As Double
 
     Private _rowTotals() As Double
-    Private Threshold As Double
-    Private ScaleFactor As Double
+    Private _percentOfTotal As Double
+    Private _vectorDifference As Double
     Private SelectedIndex As Integer
-    Private _fittedValues() As Double
-    Private _observedValues() As Double
-    Private _progressValue As Double
+    Private _columnMaximums() As Double
+    Private _columnMinimums() As Double
+    Private _cumulativePercent As Double
     Private _eigenValues() As Double
     Private _eigenVectors(,) As Double
     ''' <summary>
@@ -60,11 +60,11 @@ Partial Friend NotInheritable Class DistanceAnalysis
     Private _exitCode As Integer
     Private _clusterSizes() As Integer
     Private _pairRow As Integer
-    Private TopMargin As Integer
-    Private ColumnPosition As Integer
-    Private BottomMargin As Integer
+    Private _pairColumnItem As Integer
+    Private _blockOffset As Integer
+    Private _blockIndex As Integer
     Private _scatPlotIn As ReportTypes.ScatPlotInType
-    Private GridDivisions As Integer
+    Private _editItemIndex As Integer
     Private TickCount As Integer
     Private SectionCount As Integer
     Private _pairColumn As Integer
@@ -121,7 +121,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
     Private _pairLimit As Integer
     Private _pairLimitB As Integer
     Private _pairLimitC As Integer
-    Private _scoreSum As Integer
+    Private _factorCount As Integer
     Private _clusterMembers() As Integer
     Private _inputSize As Integer
     Private _reportHeight As Integer
@@ -156,7 +156,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
     Private _columnNorm As Double
     Private _rowNorm As Double
 
-    Private _fontSize As Integer
+    Private _plotItemIndex As Integer
     Private _sectionIndex As Integer
     ''' <summary>
     ''' A bound of 1 allocates two entries, indices 0 and 1, at construction. Both slots exist
@@ -164,13 +164,13 @@ Partial Friend NotInheritable Class DistanceAnalysis
     ''' </summary>
     Private _sectionList(1) As ReportTypes.SectionListType
 
-    Private _pageIndex As Integer
-    Private _tableRows As Integer
-    Private _tableColumns As Integer
-    Private _lowerBound As Integer
-    Private _upperBound As Integer
-    Private _pageCount As Integer
-    Private Spacing As Double
+    Private _writeSecondPlot As Integer
+    Private _writeDetails As Integer
+    Private _writePrimaryTable As Integer
+    Private _writePlot As Integer
+    Private _writeSectionTable As Integer
+    Private _writeSummary As Integer
+    Private _fittedDistance As Double
     Private _plotMode As Integer
     Private _plotTypes() As ScatterPlots.ScatterPlotType
     Private _plotTitle As String
@@ -186,7 +186,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
     Private _clusterCentres() As Double
     Private _crossProducts(,) As Double
     Private _sumSquaresB As Double
-    Private _itemScores() As Double
+    Private _dimensionErrors() As Double
     Private _sumSquaresA As Double
 
     Private _sumOfSquares As Double
@@ -195,12 +195,12 @@ Partial Friend NotInheritable Class DistanceAnalysis
 
     Private _sumSquaresTotal As Double
 
-    Private _dataRows As Integer
+    Private _ascendingCount As Integer
     Private _crossProductsB(,) As Double
     Private _factors() As Factors.FactorType
-    Private _outputFile As String
-    Private LowerLimit As Double
-    Private _dataColumns As Integer
+    Private _dimensionLabel As String
+    Private _columnMean As Double
+    Private _comparedCount As Integer
     Private _dimensionCount As Integer
     Private _selectedFactors() As Factors.FactorType
     Private _inputFile As String
@@ -219,7 +219,7 @@ Partial Friend NotInheritable Class DistanceAnalysis
     Private _stateObjects() As Object
     Private _headerText As String
     Private ExtraObjects() As Object
-    Private Eigenvalues() As Double
+    Private _recordValues() As Double
 
     Private _labels() As String
     Private TagObjects() As Object
