@@ -13,7 +13,7 @@ Partial Public NotInheritable Class ReferenceIntervals
     ''' its transformation) in break group _columnIndex (0: every group), each row repeated as often
     ''' as its frequency says, and from them, under the names the report sections read: the count;
     ''' mean, median, standard deviation, interquartile range, extremes, coefficient of variation
-    ''' and the percentiles of _eigenValues; the normal-theory reference limits at _alphaValue and
+    ''' and the percentiles of _percentileLevels; the normal-theory reference limits at _alphaValue and
     ''' _betaValue with the confidence limits of those percentiles and the percent of values beyond
     ''' them; the same percentiles of the data with their order-statistic confidence limits; and the
     ''' robust (biweight) limits with their bootstrap confidence limits. Missing results hold
@@ -54,7 +54,7 @@ Partial Public NotInheritable Class ReferenceIntervals
         c.Sup = n : c.Statistic = n : c.Stat = n : c.Level = n
         c.FirstValue = _firstValue
         c.ConvergenceTolerance = _convergenceTolerance
-        c.DeviationValue2 = _deviationValue2
+        c.DeviationValue2 = _madDivisor
         c.ComponentCount = _componentCount
 
         Dim mean As Double = Missing, sd As Double = Missing, median As Double = Missing
@@ -73,7 +73,7 @@ Partial Public NotInheritable Class ReferenceIntervals
         c.ThirdRowValues = If(sd <> Missing AndAlso mean <> 0, sd / mean, Missing)
         Dim percentiles(7) As Double
         For k As Integer = 1 To 7
-            percentiles(k) = If(n > 0, Medians.PercentileValue(_rankValue, _eigenValues(k + 1), n, sorted), Missing)
+            percentiles(k) = If(n > 0, Medians.PercentileValue(_rankValue, _percentileLevels(k + 1), n, sorted), Missing)
         Next k
         c.Value1 = percentiles(1) : c.Value2 = percentiles(2) : c.Value3 = percentiles(3) : c.Value4 = percentiles(4)
         c.Value5 = percentiles(5) : c.Value6 = percentiles(6) : c.Value7 = percentiles(7)
@@ -96,19 +96,19 @@ Partial Public NotInheritable Class ReferenceIntervals
         c.LowerValue2 = c.MeanContrast : c.MidValue2 = c.SdvContrast : c.UpperValue2 = c.MedContrast
 
         ' Robust limits: biweight estimates with bootstrap confidence limits.
-        c.TailType = _mode
+        c.TailType = _tailType
         c.ConfidenceLevel = _gammaValue
         c.LowerProbability = _alphaValue
         c.UpperProbability = _betaValue
         c.LocationTuning = _firstValue
         c.ScaleTuning = _convergenceTolerance
-        c.MadDivisor = _deviationValue2
-        c.Tolerance = _dampingFactor
-        c.MaxIterations = _lastIndex
-        c.TuningFixed = _restartCount
-        c.BootstrapEnabled = _columnIndex2
+        c.MadDivisor = _madDivisor
+        c.Tolerance = _robustTolerance
+        c.MaxIterations = _robustMaxIterations
+        c.TuningFixed = _tuningFixed
+        c.BootstrapEnabled = _bootstrapEnabled
         c.BootstrapSamples = _componentCount
-        c.BootstrapAlpha = _standardError
+        c.BootstrapAlpha = _confidenceAlpha
         c.PercentileMethod = _rankValue
         c.median = median
         DistributionEstimators.ComputeBootstrapInterval(n, sorted, c)
@@ -120,7 +120,7 @@ Partial Public NotInheritable Class ReferenceIntervals
 
     ''' <summary>
     ''' The normal-theory limit at proportion p (Percentile, mean + z(p) sd) and the two-sided
-    ''' confidence limits of that percentile at level 1 - _standardError (LowerLimit, UpperLimit).
+    ''' confidence limits of that percentile at level 1 - _confidenceAlpha (LowerLimit, UpperLimit).
     ''' </summary>
     Private Function NormalLimits(ByVal p As Double, ByVal n As Integer, ByVal mean As Double, ByVal sd As Double) As Reporting.Grid.NormFit
         Dim fit As Reporting.Grid.NormFit
@@ -129,7 +129,7 @@ Partial Public NotInheritable Class ReferenceIntervals
         fit.N = n
         fit.Mean = mean
         fit.Sigma = sd
-        fit.Alpha = _standardError
+        fit.Alpha = _confidenceAlpha
         fit.IntervalType = 3
         DistributionEstimators.ComputeProbabilityInterval(fit)
         If sd <> -1.7E+308 AndAlso p > 0 AndAlso p < 1 Then fit.Percentile = mean + NormalDistribution.ComputeNormalQuantile(p) * sd
@@ -138,14 +138,14 @@ Partial Public NotInheritable Class ReferenceIntervals
 
     ''' <summary>
     ''' The order statistics sorted(low) and sorted(high) that cover the p-th percentile with
-    ''' probability at least 1 - _standardError: each tail of the binomial count of values below
+    ''' probability at least 1 - _confidenceAlpha: each tail of the binomial count of values below
     ''' the percentile holds at most half the rest. An end beyond the data is -1.7E+308.
     ''' </summary>
     Private Sub OrderLimits(ByVal p As Double, ByVal n As Integer, ByVal sorted() As Double, ByRef lower As Double, ByRef upper As Double)
         lower = -1.7E+308
         upper = -1.7E+308
         If n < 1 OrElse p <= 0 OrElse p >= 1 Then Exit Sub
-        Dim tail As Double = _standardError / 2
+        Dim tail As Double = _confidenceAlpha / 2
         Dim low As Integer = 0, high As Integer = n + 1
         For k As Integer = 1 To n
             If MathNet.Numerics.Distributions.Binomial.CDF(p, n, k - 1) <= tail Then low = k
@@ -187,7 +187,7 @@ Partial Public NotInheritable Class ReferenceIntervals
     ''' </summary>
     Private Sub WriteOneSidedRobustIntervals(ByVal printOption As Integer)
         If printOption = 1 And _mode2 = 0 Then Exit Sub
-        BuildReport(_mode, printOption, 2)
+        BuildReport(_tailType, printOption, 2)
         For _rowIndex = 1 To _rowCount
             If _rowCount > 1 And _intervalCount > 1 Then
                 ReportPrinter.WriteBlankLine(_report)
@@ -200,7 +200,7 @@ Partial Public NotInheritable Class ReferenceIntervals
                 Dim col As Integer = If(_columnIndex = _intervalCount + 1, 0, _columnIndex)
                 Dim limits() As Double
                 With _cells(_rowIndex, col)
-                    limits = If(_mode = 1, New Double() {.Termfactor, .L, .U}, New Double() {.Esumx, .Esumxsquared, .Sumxbxc})
+                    limits = If(_tailType = 1, New Double() {.Termfactor, .L, .U}, New Double() {.Esumx, .Esumxsquared, .Sumxbxc})
                     ReDim _rowValues(8)
                     _rowValues(0) = If(_intervalCount < 2, .Label, .GroupLabel)
                     _rowValues(1) = .NN

@@ -45,22 +45,22 @@ Partial Public NotInheritable Class ReferenceIntervals
         End If
 
         _componentCount = CInt(_cellTypes(60).ParagraphValues(0))
-        _deviationValue2 = MathHelper.CheckDbl(_cellTypes(53).ParagraphValues(0), 0.6745)
+        _madDivisor = MathHelper.CheckDbl(_cellTypes(53).ParagraphValues(0), 0.6745)
         _firstValue = MathHelper.CheckDbl(_cellTypes(50).ParagraphValues(0), 3.7)
-        _restartCount = CInt(_cellTypes(58).ParagraphValues(0))
+        _tuningFixed = CInt(_cellTypes(58).ParagraphValues(0))
         _convergenceTolerance = MathHelper.CheckDbl(_cellTypes(51).ParagraphValues(0), 205.4)
-        _dampingFactor = MathHelper.CheckDbl(_cellTypes(55).ParagraphValues(0), 0.001)
-        _lastIndex = CInt(_cellTypes(56).ParagraphValues(0))
-        _columnIndex2 = CInt(_cellTypes(59).ParagraphValues(0))
+        _robustTolerance = MathHelper.CheckDbl(_cellTypes(55).ParagraphValues(0), 0.001)
+        _robustMaxIterations = CInt(_cellTypes(56).ParagraphValues(0))
+        _bootstrapEnabled = CInt(_cellTypes(59).ParagraphValues(0))
 
         'Get the formats.
         _intervalFormat = ValueFormatter.GetFormat(_cellTypes(12).ParagraphValues(0), _iterationCount)
         _percentFormat = ValueFormatter.GetFormat(_cellTypes(13).ParagraphValues(0), _iterationCount)
         _decimalFormat = ValueFormatter.GetFormat(_cellTypes(14).ParagraphValues(0), _iterationCount)
         _headerText = ValueFormatter.GetFormat(_cellTypes(43).ParagraphValues(0), _iterationCount)
-        _upperFormat = ValueFormatter.GetFormat(_cellTypes(44).ParagraphValues(0), _iterationCount)
+        _limitFormat = ValueFormatter.GetFormat(_cellTypes(44).ParagraphValues(0), _iterationCount)
         _numberFormat = ValueFormatter.GetFormat(_cellTypes(45).ParagraphValues(0), _iterationCount)
-        _responseName = ValueFormatter.GetFormat(_cellTypes(47).ParagraphValues(0), _iterationCount)
+        _alphaFormat = ValueFormatter.GetFormat(_cellTypes(47).ParagraphValues(0), _iterationCount)
         _numberFormat2 = ValueFormatter.GetFormat(_cellTypes(48).ParagraphValues(0), _iterationCount)
         _medianFormat = ValueFormatter.GetFormat(_cellTypes(42).ParagraphValues(0), _iterationCount)
 
@@ -102,18 +102,18 @@ Partial Public NotInheritable Class ReferenceIntervals
 
         ' Slots 2 to 8 hold fixed quantiles. Slots 1 and 9 are filled below with the lower and
         ' upper fractions for the chosen mode.
-        _eigenValues = New Double(9) {}
-        _eigenValues(2) = 0.05
-        _eigenValues(3) = 0.1
-        _eigenValues(4) = 0.25
-        _eigenValues(5) = 0.5
-        _eigenValues(6) = 0.75
-        _eigenValues(7) = 0.9
-        _eigenValues(8) = 0.95
+        _percentileLevels = New Double(9) {}
+        _percentileLevels(2) = 0.05
+        _percentileLevels(3) = 0.1
+        _percentileLevels(4) = 0.25
+        _percentileLevels(5) = 0.5
+        _percentileLevels(6) = 0.75
+        _percentileLevels(7) = 0.9
+        _percentileLevels(8) = 0.95
 
         'Get the value list.
-        _mode = CInt(_cellTypes(46).ParagraphValues(0))
-        Select Case _mode
+        _tailType = CInt(_cellTypes(46).ParagraphValues(0))
+        Select Case _tailType
             Case 0
                 Select Case _cellTypes(36).ParagraphValues(0)
                     Case 0
@@ -149,8 +149,8 @@ Partial Public NotInheritable Class ReferenceIntervals
                 _alphaValue /= 100
                 _betaValue /= 100
 
-                _eigenValues(1) = _alphaValue
-                _eigenValues(9) = _betaValue
+                _percentileLevels(1) = _alphaValue
+                _percentileLevels(9) = _betaValue
             Case 1
                 _betaValue = MathHelper.CheckDbl(_cellTypes(63).ParagraphValues(0), 0)
                 If Not (_betaValue > 0 And _betaValue < 100) Then
@@ -162,8 +162,8 @@ Partial Public NotInheritable Class ReferenceIntervals
 
                 _gammaValue /= 100
                 _betaValue /= 100
-                _eigenValues(1) = _alphaValue
-                _eigenValues(9) = _betaValue
+                _percentileLevels(1) = _alphaValue
+                _percentileLevels(9) = _betaValue
             Case 2
                 _alphaValue = MathHelper.CheckDbl(_cellTypes(61).ParagraphValues(0), 0)
 
@@ -176,8 +176,8 @@ Partial Public NotInheritable Class ReferenceIntervals
                     _alphaValue = 0.025
                 End If
                 _alphaValue /= 100
-                _eigenValues(1) = _alphaValue
-                _eigenValues(9) = _betaValue
+                _percentileLevels(1) = _alphaValue
+                _percentileLevels(9) = _betaValue
         End Select
 
         ' The 0-based option value is shifted by one to select the matching entry from the split
@@ -190,12 +190,12 @@ Partial Public NotInheritable Class ReferenceIntervals
 
         'Get the report options.
         _rightCount = CInt(_cellTypes(10).ParagraphValues(0))
-        _lineWidth = CInt(_cellTypes(15).ParagraphValues(0))
-        _fontSize = CInt(_cellTypes(49).ParagraphValues(0))
-        _pointSize = CInt(_cellTypes(16).ParagraphValues(0))
-        _marginLeft = CInt(_cellTypes(20).ParagraphValues(0))
-        _marginRight = CInt(_cellTypes(21).ParagraphValues(0))
-        _tableHeight = CInt(_cellTypes(17).ParagraphValues(0))
+        _writeSummary = CInt(_cellTypes(15).ParagraphValues(0))
+        _writeNormalLimits = CInt(_cellTypes(49).ParagraphValues(0))
+        _writePercentiles = CInt(_cellTypes(16).ParagraphValues(0))
+        _writeParametric = CInt(_cellTypes(20).ParagraphValues(0))
+        _writeRobust = CInt(_cellTypes(21).ParagraphValues(0))
+        _writeNonparametric = CInt(_cellTypes(17).ParagraphValues(0))
         _tableWidth = CInt(_cellTypes(18).ParagraphValues(0))
         _marginBottom = CInt(_cellTypes(19).ParagraphValues(0))
 
@@ -212,16 +212,16 @@ Partial Public NotInheritable Class ReferenceIntervals
         _parameterCount = _pointSpec.MacroCount
         _meanValue = 0.05
 
-        _standardError = MathHelper.CheckDbl(_cellTypes(39).ParagraphValues(0), 0)
-        If _standardError <= 0 Or _standardError >= 100 Then
+        _confidenceAlpha = MathHelper.CheckDbl(_cellTypes(39).ParagraphValues(0), 0)
+        If _confidenceAlpha <= 0 Or _confidenceAlpha >= 100 Then
             _formatPattern = StringTable.GetString(1244580)
             GoTo ShowError
         End If
-        _titleText = ValueFormatter.FormatValue(_standardError, _responseName)
+        _alphaText = ValueFormatter.FormatValue(_confidenceAlpha, _alphaFormat)
 
         ' The percentage is formatted into the title first and then turned into a complement
         ' fraction. For example, 95 becomes 0.05.
-        _standardError = 1 - _standardError / 100
+        _confidenceAlpha = 1 - _confidenceAlpha / 100
 
         Call NoteWriter.AppendText(_outputPanel.RichTextBox_Notes, ReportSettings.MessageTexts(65))
 
@@ -241,7 +241,7 @@ Partial Public NotInheritable Class ReferenceIntervals
         _factors(1).Varin = SpecParser.ReadFirstValue(0, _cellTypes(2).ParagraphValues(0))
         Call ColumnWriter.SetupBreaks(_breakParameter, _factors, _cellMatrix, False, False, 0)
 
-        _seedValue = 0
+        _pictureCount = 0
         ' With no break variables, every row goes into the single column 1. Otherwise, columns 0
         ' to NumBreaks are filled for each row.
         If _breakParameter.NumVars = 0 Then
@@ -263,45 +263,45 @@ Partial Public NotInheritable Class ReferenceIntervals
 
         ApplyTitles()
 
-        If _lineWidth <> 0 Then
+        If _writeSummary <> 0 Then
             BuildReport()
         End If
 
-        If _fontSize <> 0 Then
+        If _writeNormalLimits <> 0 Then
             WriteNormalLimitsTable()
         End If
 
-        If _pointSize <> 0 Then
+        If _writePercentiles <> 0 Then
             WritePercentilesTable()
         End If
 
         'Now, write the distribution specific text.
-        Select Case _mode
+        Select Case _tailType
             ' Each enabled section is written twice, once for pass 0 and once for pass 1, in the
             ' order shown.
             Case 0 'Both tails.
-                If _marginLeft <> 0 Then
+                If _writeParametric <> 0 Then
                     WriteTwoSidedParametricIntervals(0)
                     WriteTwoSidedParametricIntervals(1)
                 End If
-                If _tableHeight <> 0 Then
+                If _writeNonparametric <> 0 Then
                     WriteTwoSidedNonparametricIntervals(0)
                     WriteTwoSidedNonparametricIntervals(1)
                 End If
-                If _marginRight <> 0 Then
+                If _writeRobust <> 0 Then
                     WriteTwoSidedRobustIntervals(0)
                     WriteTwoSidedRobustIntervals(1)
                 End If
             Case 1, 2 'One sided.
-                If _marginLeft <> 0 Then
+                If _writeParametric <> 0 Then
                     WriteOneSidedParametricIntervals(0)
                     WriteOneSidedParametricIntervals(1)
                 End If
-                If _tableHeight <> 0 Then
+                If _writeNonparametric <> 0 Then
                     WriteOneSidedNonparametricIntervals(0)
                     WriteOneSidedNonparametricIntervals(1)
                 End If
-                If _marginRight <> 0 Then
+                If _writeRobust <> 0 Then
                     WriteOneSidedRobustIntervals(0)
                     WriteOneSidedRobustIntervals(1)
                 End If
@@ -312,9 +312,9 @@ Partial Public NotInheritable Class ReferenceIntervals
         _levelCount = 0
         ' Sections are resolved only when the passes above raised this counter above the zero set
         ' before the cells were stored.
-        If _seedValue > 0 Then
+        If _pictureCount > 0 Then
             _report.FirstSectionTitle = 1
-            Call ReportPrinter.WritePictureSection(_seedValue, _footerText, 123, 122, 7, _gridLabels, _sectionCount, _titles, _rulers, _sectionLists, _report)
+            Call ReportPrinter.WritePictureSection(_pictureCount, _footerText, 123, 122, 7, _gridLabels, _sectionCount, _titles, _rulers, _sectionLists, _report)
         End If
 
         Call ReportPrinter.ReserveSectionSlots(0, _sectionCount, _sectionLists, _titles)

@@ -141,8 +141,8 @@ Partial Public NotInheritable Class ReferenceIntervals
                     _rowValues(1) = .N
                     _rowValues(2) = ValueFormatter.FormatValue(.BoundsRecord, _intervalFormat)
                     _rowValues(3) = ValueFormatter.FormatValue(.Spread, _headerText)
-                    _rowValues(4) = ValueFormatter.FormatValue(.LowerLimit, _upperFormat)
-                    _rowValues(5) = ValueFormatter.FormatValue(.UpperLimit, _upperFormat)
+                    _rowValues(4) = ValueFormatter.FormatValue(.LowerLimit, _limitFormat)
+                    _rowValues(5) = ValueFormatter.FormatValue(.UpperLimit, _limitFormat)
                     _rowValues(6) = ValueFormatter.FormatValue(.ThirdRowValues, _medianFormat)
                     _rowValues(7) = ValueFormatter.FormatValue(.LowerPercent, _percentFormat)
                     _rowValues(8) = ValueFormatter.FormatValue(.UpperPercent, _percentFormat)

@@ -14,7 +14,7 @@ Partial Public NotInheritable Class ReferenceIntervals
 
         ' When printOption is 1 and _mode2 is 0, nothing is written, not even the summary line.
         If printOption = 1 And _mode2 = 0 Then Exit Sub
-        BuildReport(_mode, printOption, 1)
+        BuildReport(_tailType, printOption, 1)
 
         For _rowIndex = 1 To _rowCount
             ' The row heading appears only when there are several rows and several intervals.
@@ -48,9 +48,9 @@ Partial Public NotInheritable Class ReferenceIntervals
                     End If
                     _rowValues(1) = .Count
 
-                    ' When _mode is 1 the first set of limits is used. Any other value uses the
+                    ' When _tailType is 1 the first set of limits is used. Any other value uses the
                     ' set ending in 2.
-                    If _mode = 1 Then
+                    If _tailType = 1 Then
                         If printOption = 0 Then
                             _rowValues(2) = ValueFormatter.FormatValue(.LowerValue, _numberFormat)
                             _rowValues(3) = ValueFormatter.FormatValue(.MidValue, _numberFormat)

@@ -118,7 +118,7 @@ Partial Public NotInheritable Class ReferenceIntervals
 		Dim Torule2() As Double = {0, 0.5, 1.6, 0.9, 0.85, 0.85, 1, 0.85, 0.85}
 		ReportPrinter.ApplyRulerPreset(0, Torule2, Xln3)
 		ReportPrinter.ApplyFormatting(_report, 1, 1)
-		Dim VbL As String = StringTable.GetString(1245468) & _titleText & StringTable.GetString(1245473)
+		Dim VbL As String = StringTable.GetString(1245468) & _alphaText & StringTable.GetString(1245473)
 		Select Case Type
 			Case 0
 				' The rates are stored as fractions and shown as percentages, so 0.95 prints as

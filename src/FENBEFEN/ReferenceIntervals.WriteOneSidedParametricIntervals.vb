@@ -13,7 +13,7 @@ Partial Public NotInheritable Class ReferenceIntervals
       ' The converted table is printed only when _mode2 is nonzero.
       If Transformed = 1 And _mode2 = 0 Then Exit Sub
 
-      BuildReport(_mode, Transformed, 0)
+      BuildReport(_tailType, Transformed, 0)
 
       Dim PowerTrans As Integer
       Dim AddConst As Double
@@ -56,7 +56,7 @@ Partial Public NotInheritable Class ReferenceIntervals
 
             ' Mode 1 prints mean, median and LMean. Any other mode prints SD, MeanDifference and
             ' LSD.
-            If _mode = 1 Then
+            If _tailType = 1 Then
                If Transformed = 0 Then
                   _rowValues(2) = ValueFormatter.FormatValue(_cells(_rowIndex, JJ).mean, _numberFormat)
                   _rowValues(3) = ValueFormatter.FormatValue(_cells(_rowIndex, JJ).median, _numberFormat)

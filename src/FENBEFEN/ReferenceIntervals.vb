@@ -10,7 +10,7 @@ Namespace FENBEFEN
         Dim _meanValue As Double
         Dim _sampleSize As Integer
         Dim _footerText As String
-        Dim _columnIndex2 As Integer
+        Dim _bootstrapEnabled As Integer
         Dim _breakParameter As Reporting.ReportTypes.BreakParmType
         ''' <summary>
         ''' The bound 5 is the upper index, not the count, so this array has six elements, indices 0
@@ -27,8 +27,8 @@ Namespace FENBEFEN
         Dim _lowerBound As Double
         Dim _upperBound As Double
         Dim _confidenceLevel As Double
-        Dim _standardError As Double
-        Dim _titleText As String
+        Dim _confidenceAlpha As Double
+        Dim _alphaText As String
         Dim _pooledVariance As Double
         Dim _startIndex As Integer
         Dim _endIndex As Integer
@@ -41,9 +41,9 @@ Namespace FENBEFEN
         Dim _percentFormat As String
         Dim _decimalFormat As String
         Dim _headerText As String
-        Dim _upperFormat As String
+        Dim _limitFormat As String
         Dim _numberFormat As String
-        Dim _responseName As String
+        Dim _alphaFormat As String
         Dim _numberFormat2 As String
         Dim _medianFormat As String
         Dim _scaleFactor As Double
@@ -91,14 +91,14 @@ Namespace FENBEFEN
         Dim _normTest As Reporting.Grid.NormTestType
         Dim _probabilityValue As Double
         Dim _intervalCount As Integer
-        Dim _seedValue As Integer
+        Dim _pictureCount As Integer
         Dim _maxIterations As Integer
         Dim _rowCount As Integer
         Dim _cellTypes() As Reporting.ReportTypes.CellRecord
         Dim _loadFactor As Double
         Dim _coefficients() As Double
         Dim _labelValues() As Object
-        Dim _eigenValues() As Double
+        Dim _percentileLevels() As Double
         Dim _signalLevel As Double
         Dim _rankValue As Integer
         Dim _commentText As String
@@ -115,7 +115,7 @@ Namespace FENBEFEN
         Dim _sourceName As String
         Dim _alphaValue As Double
         Dim _betaValue As Double
-        Dim _mode As Integer
+        Dim _tailType As Integer
         Dim _pageCount As Integer
         Dim _dimensionCount As Integer
         Dim _parameterCount As Integer
@@ -131,14 +131,14 @@ Namespace FENBEFEN
         Dim _axisMaximum As Double
         Dim _axisStep As Double
         Dim _tableWidth As Integer
-        Dim _tableHeight As Integer
-        Dim _marginLeft As Integer
-        Dim _marginRight As Integer
+        Dim _writeNonparametric As Integer
+        Dim _writeParametric As Integer
+        Dim _writeRobust As Integer
         Dim _marginTop As Integer
         Dim _marginBottom As Integer
-        Dim _fontSize As Integer
-        Dim _lineWidth As Integer
-        Dim _pointSize As Integer
+        Dim _writeNormalLimits As Integer
+        Dim _writeSummary As Integer
+        Dim _writePercentiles As Integer
         Dim _indexList() As Integer
         Dim _maxWidth As Integer
         Dim _sumValue As Double
@@ -185,9 +185,9 @@ Namespace FENBEFEN
         Dim _componentCount As Integer
         Dim _firstValue As Double
         Dim _convergenceTolerance As Double
-        Dim _restartCount As Integer
-        Dim _deviationValue2 As Double
-        Dim _dampingFactor As Double
-        Dim _lastIndex As Integer
+        Dim _tuningFixed As Integer
+        Dim _madDivisor As Double
+        Dim _robustTolerance As Double
+        Dim _robustMaxIterations As Integer
     End Class
 End Namespace
