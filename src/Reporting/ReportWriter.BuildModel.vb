@@ -24,7 +24,7 @@ Partial Friend NotInheritable Class ReportWriter
         On Error GoTo ErrorHandler
 
         ValueTools.LoadLabels(PNum, _columnHeaders)
-        MathHelper.ReadNumber(_dataColumns(13).ParagraphValues(0), _model.Scaling, _plotHeight)
+        MathHelper.ReadNumber(_dataColumns(13).ParagraphValues(0), _model.Scaling, _readStatus)
         _model.ModelType.Intercept = CInt(NewLateBinding.LateGet(Nothing, GetType(System.Math), StringTable.GetString(180515), New Object() {_dataColumns(6).ParagraphValues(0) - 1}, Nothing, Nothing, Nothing))
         ' NoInt is the complement of Intercept: Intercept 1 gives NoInt 0, and Intercept 0 gives
         ' NoInt 1.
@@ -67,10 +67,10 @@ Partial Friend NotInheritable Class ReportWriter
             ' Reads the option table as fixed three-character fields, one per format slot; slot 2,
             ' for example, comes from characters 4 to 6.
             ColumnIndex = CInt(Val(Mid(StringTable.GetString(1183261), 1 + (ActiveIndex - 1) * 3, 3)))
-            _replicateCount = CInt(_dataColumns(ColumnIndex).ParagraphValues(0))
+            _decimalsChoice = CInt(_dataColumns(ColumnIndex).ParagraphValues(0))
             ' A value of 0 means no variable was chosen, so a default format is used depending on
             ' FieldWidth; otherwise the value is one past the variable index.
-            Select Case _replicateCount
+            Select Case _decimalsChoice
                 Case 0
                     If FieldWidth = 2 Then
                         _formatStrings(ActiveIndex) = StringTable.GetString(180486)
@@ -78,7 +78,7 @@ Partial Friend NotInheritable Class ReportWriter
                         _formatStrings(ActiveIndex) = StringTable.GetString(949498)
                     End If
                 Case Else
-                    _formatStrings(ActiveIndex) = IndexHelper.GetDecimalFormat(_replicateCount - 1, 20, True)
+                    _formatStrings(ActiveIndex) = IndexHelper.GetDecimalFormat(_decimalsChoice - 1, 20, True)
             End Select
         Next
 
@@ -92,10 +92,10 @@ Partial Friend NotInheritable Class ReportWriter
             _model.Doses(ActiveIndex) = Int(_model.Doses(ActiveIndex))
         Next
 
-        MathHelper.ReadNumber(_dataColumns(17).ParagraphValues(0), _model.Margin2, _plotHeight)
+        MathHelper.ReadNumber(_dataColumns(17).ParagraphValues(0), _model.Margin2, _readStatus)
         _model.Margin2 = System.Math.Abs(_model.Margin2)
-        MathHelper.ReadNumber(_dataColumns(5).ParagraphValues(0), _model.Power, _plotHeight)
-        MathHelper.ReadNumber(_dataColumns(9).ParagraphValues(0), _model.Delta, _plotHeight)
+        MathHelper.ReadNumber(_dataColumns(5).ParagraphValues(0), _model.Power, _readStatus)
+        MathHelper.ReadNumber(_dataColumns(9).ParagraphValues(0), _model.Delta, _readStatus)
         _model.Cycles = CInt(_dataColumns(7).ParagraphValues(0))
         ' Abs keeps the ceiling non-negative whichever tail the quantile falls in. With Power 0.05
         ' the argument is 0.025, and Method formats 100 * 0.95 = 95.
@@ -272,9 +272,9 @@ Partial Friend NotInheritable Class ReportWriter
             GoTo ShowMessage
         End If
 
-        _bootstrapReps = CellWriter.GetCount()
+        _recordCount = CellWriter.GetCount()
         ' Fewer than 2 from GetCount stops the run before anything is fitted.
-        If _bootstrapReps < 2 Then
+        If _recordCount < 2 Then
             _model.Model = StringTable.GetString(940610)
             GoTo ShowMessage
         End If
@@ -282,12 +282,12 @@ Partial Friend NotInheritable Class ReportWriter
         ProgressReporter.DoEvents()
         ReportPrinter.ResetDocument(Header)
 
-        ' _fontSize is 1 only when Shift is 0 and one of the two term sections (printed below
+        ' _writeTermSections is 1 only when Shift is 0 and one of the two term sections (printed below
         ' under the same conditions) is requested.
         If _model.Shift = 0 And (_dataColumns(197).ParagraphValues(0) = 1 Or _dataColumns(198).ParagraphValues(0) = 1) Then
-            _fontSize = 1
+            _writeTermSections = 1
         Else
-            _fontSize = 0
+            _writeTermSections = 0
         End If
 
         InitializeRulers()

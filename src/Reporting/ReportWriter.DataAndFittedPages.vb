@@ -134,24 +134,24 @@ Namespace Reporting
 
 				With Rows(RowIndex)
 					RowValues(1) = .Index
-					_safeDivisor = .Weight
+					_weight = .Weight
 					' A zero or negative weight is replaced by 1, so the coefficient becomes
 					' Leverage * Margin2 and the division cannot fail.
-					If _safeDivisor <= 0 Then _safeDivisor = 1
-					Coefficient = .Leverage / _safeDivisor * _model.Margin2
+					If _weight <= 0 Then _weight = 1
+					Coefficient = .Leverage / _weight * _model.Margin2
 					RowValues(2) = ValueFormatter.FormatValue(Coefficient, _formatStrings(9))
 
 					' Log needs a positive mean, so a zero or negative coefficient leaves all five
 					' probability cells blank.
 					If Coefficient > 0.0 Then
-						_correlation = Math.Log(Coefficient)
+						_logCoefficient = Math.Log(Coefficient)
 
 						For ActiveIndex = 1 To 5
 							If ActiveIndex <= _model.Columns Then
 								' Log of the Poisson probability of count k at mean Coefficient:
 								' -mu + k*ln(mu) - ln(k!). For mu = 2 and k = 1 this is -2 + 0.693
 								' - 0 = -1.307, and Exp gives about 0.271.
-								_lambdaValue = -Coefficient + _model.Doses(ActiveIndex) * _correlation - _expectedValues2(ActiveIndex)
+								_lambdaValue = -Coefficient + _model.Doses(ActiveIndex) * _logCoefficient - _expectedValues2(ActiveIndex)
 								' Only log values at or below e are exponentiated; above that, the
 								' cell stays blank.
 								If _lambdaValue <= _expLimit Then

@@ -58,20 +58,20 @@ Namespace Reporting
                 If Root > 0.0# Then
                     ' Chi-square is (Beta / SE)^2. For example, Beta 2 and SE 0.5 give 16.
                     LogLikeDifference = (_subModel.Beta(ActiveIndex) / Root) ^ 2
-                    _powerTarget = 1.0# - NormalDistribution.ChiSquareCdf(LogLikeDifference, 1.0#)
+                    _chiSquarePValue = 1.0# - NormalDistribution.ChiSquareCdf(LogLikeDifference, 1.0#)
                     ' Limits are Beta ± Ceiling * SE. For example, Beta 2, SE 0.5 and Ceiling 1.96
                     ' give 1.02 and 2.98.
                     RowValues(6) = ValueFormatter.FormatValue(_subModel.Beta(ActiveIndex) - _model.Ceiling * Root, _formatStrings(1))
                     RowValues(7) = ValueFormatter.FormatValue(_subModel.Beta(ActiveIndex) + _model.Ceiling * Root, _formatStrings(1))
                 Else
                     LogLikeDifference = -1.7E+308
-                    _powerTarget = -1.7E+308
+                    _chiSquarePValue = -1.7E+308
                     RowValues(6) = -1.7E+308
                     RowValues(7) = -1.7E+308
                 End If
 
                 RowValues(4) = ValueFormatter.FormatValue(LogLikeDifference, _formatStrings(3))
-                RowValues(5) = ValueFormatter.FormatValue(_powerTarget, _formatStrings(5))
+                RowValues(5) = ValueFormatter.FormatValue(_chiSquarePValue, _formatStrings(5))
 
                 '..if label must be split
                 If Len(RowValues(1)) > _model.Levels Then

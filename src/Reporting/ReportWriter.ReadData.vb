@@ -3,17 +3,17 @@ Namespace Reporting
         Private Sub ReadData()
             _titleText = ""
             ' Slots 1 to NumNumericXs hold the numeric predictors, then NumNumericXs+1 the
-            ' response, +2 the frequency and +3 the exposure. _lowerLimits gathers
-            ' frequency-weighted sums, _scales the running minimum and _offsets the running
+            ' response, +2 the frequency and +3 the exposure. _weightedSums gathers
+            ' frequency-weighted sums, _minimums the running minimum and _maximums the running
             ' maximum.
-            ReDim _lowerLimits(_model.Rounds + 3)
-            ReDim _scales(_model.Rounds + 3)
-            ReDim _offsets(_model.Rounds + 3)
+            ReDim _weightedSums(_model.Rounds + 3)
+            ReDim _minimums(_model.Rounds + 3)
+            ReDim _maximums(_model.Rounds + 3)
             For ActiveIndex = 1 To _model.Rounds + 3
                 ' Start at the extremes so the first accepted value replaces both the minimum and
                 ' the maximum.
-                _scales(ActiveIndex) = 1.7E+308
-                _offsets(ActiveIndex) = -1.7E+308
+                _minimums(ActiveIndex) = 1.7E+308
+                _maximums(ActiveIndex) = -1.7E+308
             Next ActiveIndex
             _model.SumFreq = 0
             ReDim _extraValues(_groupCount)
@@ -23,10 +23,10 @@ Namespace Reporting
             Next ActiveIndex
             ReDim _model.ModelType.Cat(_model.Rows)
             _model.CountType.Total = 0
-            ReDim Rows(_bootstrapReps)
+            ReDim Rows(_recordCount)
             _model.SumFreq = 0
             _model.Kappa = 0
-            For RowIndex = 1 To _bootstrapReps
+            For RowIndex = 1 To _recordCount
                 ' Every 20th row yields to the UI and appends the row number to the notes.
                 If RowIndex Mod 20 = 0 Then
                     ProgressReporter.DoEvents()
@@ -69,10 +69,10 @@ Namespace Reporting
                             End If
                             If _model.Rows > 0 Then
                                 For _startRow = 1 To _model.Rows
-                                    _pageCount = _startRow + _model.Rounds
+                                    _factorSlot = _startRow + _model.Rounds
                                     ' Ids receives the category's position in first-seen order and
                                     ' is remapped after sorting.
-                                    LogLinearModelHelpers.AddUniqueObject(_extraValues(_model.ModelType.Vars(_pageCount).Var.VarNo), _model.ModelType.Vars(_pageCount).Var.DataType, _model.ModelType.Cat(_startRow).NumC, _model.ModelType.Cat(_startRow).C, Rows(_model.CountType.Total).Ids(_startRow))
+                                    LogLinearModelHelpers.AddUniqueObject(_extraValues(_model.ModelType.Vars(_factorSlot).Var.VarNo), _model.ModelType.Vars(_factorSlot).Var.DataType, _model.ModelType.Cat(_startRow).NumC, _model.ModelType.Cat(_startRow).C, Rows(_model.CountType.Total).Ids(_startRow))
                                 Next _startRow
                             End If
                             .Rank = 0
@@ -124,26 +124,26 @@ Namespace Reporting
                                 For ActiveIndex = 1 To _model.Rounds
                                     ' Minimum and maximum ignore frequency. Only the sum is
                                     ' weighted.
-                                    _standardError = CDbl(_extraValues(_valueTypes(ActiveIndex).VarNo))
-                                    If _standardError < _scales(ActiveIndex) Then _scales(ActiveIndex) = _standardError
-                                    If _standardError > _offsets(ActiveIndex) Then _offsets(ActiveIndex) = _standardError
-                                    _lowerLimits(ActiveIndex) += _standardError * .Gamma
+                                    _cellValue = CDbl(_extraValues(_valueTypes(ActiveIndex).VarNo))
+                                    If _cellValue < _minimums(ActiveIndex) Then _minimums(ActiveIndex) = _cellValue
+                                    If _cellValue > _maximums(ActiveIndex) Then _maximums(ActiveIndex) = _cellValue
+                                    _weightedSums(ActiveIndex) += _cellValue * .Gamma
                                 Next ActiveIndex
                                 _activeIndex = _model.Rounds + 1
-                                _lowerLimits(_activeIndex) = _lowerLimits(_activeIndex) + .Scale * .Gamma
-                                If .Scale < _scales(_activeIndex) Then _scales(_activeIndex) = .Scale
-                                If .Scale > _offsets(_activeIndex) Then _offsets(_activeIndex) = .Scale
+                                _weightedSums(_activeIndex) = _weightedSums(_activeIndex) + .Scale * .Gamma
+                                If .Scale < _minimums(_activeIndex) Then _minimums(_activeIndex) = .Scale
+                                If .Scale > _maximums(_activeIndex) Then _maximums(_activeIndex) = .Scale
                                 If _model.Repeats > 0 Then
                                     _activeIndex = _model.Rounds + 2
-                                    _lowerLimits(_activeIndex) += .Gamma
-                                    If .Gamma < _scales(_activeIndex) Then _scales(_activeIndex) = .Gamma
-                                    If .Gamma > _offsets(_activeIndex) Then _offsets(_activeIndex) = .Gamma
+                                    _weightedSums(_activeIndex) += .Gamma
+                                    If .Gamma < _minimums(_activeIndex) Then _minimums(_activeIndex) = .Gamma
+                                    If .Gamma > _maximums(_activeIndex) Then _maximums(_activeIndex) = .Gamma
                                 End If
                                 If _model.Stage > 0 Then
                                     _activeIndex = _model.Rounds + 3
-                                    _lowerLimits(_activeIndex) += .Weight * .Gamma
-                                    If .Weight < _scales(_activeIndex) Then _scales(_activeIndex) = .Weight
-                                    If .Weight > _offsets(_activeIndex) Then _offsets(_activeIndex) = .Weight
+                                    _weightedSums(_activeIndex) += .Weight * .Gamma
+                                    If .Weight < _minimums(_activeIndex) Then _minimums(_activeIndex) = .Weight
+                                    If .Weight > _maximums(_activeIndex) Then _maximums(_activeIndex) = .Weight
                                 End If
                             End If
                         End With
@@ -175,13 +175,13 @@ Namespace Reporting
                     ColumnWriter.TabulateCategories(_model.ModelType.Cat(ActiveIndex).NumC, _model.ModelType.Cat(ActiveIndex).C, _model.ModelType.Cat(ActiveIndex).CI, _model.ModelType.Cat(ActiveIndex).CIS, _model.ModelType.Vars(ColumnIndex).Var)
                     _model.ModelType.Vars(ColumnIndex).NumLevels = _model.ModelType.Cat(ActiveIndex).NumC
                 Next ActiveIndex
-                For _seedValue = 1 To _model.CountType.Total
-                    With Rows(_seedValue)
+                For _dataRowIndex = 1 To _model.CountType.Total
+                    With Rows(_dataRowIndex)
                         For ActiveIndex = 1 To _model.Rows
                             .Ids(ActiveIndex) = _model.ModelType.Cat(ActiveIndex).CIS(.Ids(ActiveIndex))
                         Next ActiveIndex
                     End With
-                Next _seedValue
+                Next _dataRowIndex
                 ModelBuilder2.SetCategoryCoding(1, _model.Rounds, _model.Rows, _model.CodingType, _categoryType, _model.ModelType)
             End If
             ' Category coding reports problems through FormError and does not raise an exception.

@@ -16,7 +16,7 @@ Namespace Reporting
                 ReDim _model.XIncludedInSub(_model.ModelType.NumXs)
                 _subModel.NumActiveXs = _model.ModelType.NumXs
 
-                If _fontSize <> 0 Then
+                If _writeTermSections <> 0 Then
                     ' Drop-one fits that skip the intercept term. Each stores the log likelihood
                     ' of the model without that term.
                     For TermIndex = 1 + _model.ModelType.Intercept To _model.ModelType.NumTerms
@@ -67,9 +67,9 @@ Namespace Reporting
 
                 ' Detail rows start with room for 100 entries and grow by 50 whenever an entry
                 ' would overflow.
-                _classCount = 100
-                _decimalPlaces = 0
-                ReDim _detailRows(_classCount)
+                _detailCapacity = 100
+                _stepCount = 0
+                ReDim _detailRows(_detailCapacity)
                 ' Summaries are indexed by step number.
                 ReDim _poissonSummaries(_model.Window + 1)
 
@@ -86,7 +86,7 @@ Namespace Reporting
                 ' Near the lowest double, so the first fitted candidate always becomes the best.
                 ' The value is never reset between steps, so a later term must beat the previous
                 ' step's best log likelihood.
-                _confidenceLevel = -1.7E+308
+                _bestLogLike = -1.7E+308
                 ' The step number also counts the terms in the model after that step and is stored
                 ' as NumTerms.
                 For _rowOffset = _model.ModelType.Intercept + 1 To _model.Window
@@ -105,7 +105,7 @@ Namespace Reporting
                             ' Zero the slots written by the previous candidate, whose degrees of
                             ' freedom may differ from this one's.
                             If (_selectedIndex > 0) Then
-                                For _iterationLimit = 1 To _selectedIndex
+                                For _dfIndex = 1 To _selectedIndex
                                     ColumnIndex = ColumnIndex + 1
                                     _secondarySubModel.IXD(ColumnIndex) = 0
                                 Next
@@ -113,9 +113,9 @@ Namespace Reporting
 
                             ColumnIndex = _endRow
                             _selectedIndex = _model.ModelType.Terms(TermIndex).NumDF
-                            For _iterationLimit = 1 To _selectedIndex
+                            For _dfIndex = 1 To _selectedIndex
                                 ColumnIndex = ColumnIndex + 1
-                                _secondarySubModel.IXD(ColumnIndex) = _model.ModelType.Terms(TermIndex).df(_iterationLimit)
+                                _secondarySubModel.IXD(ColumnIndex) = _model.ModelType.Terms(TermIndex).df(_dfIndex)
                             Next
                             _secondarySubModel.NumActiveXs = ColumnIndex
                             Call ModelFitter.Fit(_model, _secondarySubModel, Rows, _panelForm)
@@ -123,13 +123,13 @@ Namespace Reporting
                             If (_model.ModelType.Intercept = 1) Then
                                 ' The intercept-only row is recorded once, on the first candidate
                                 ' fit, while no detail row exists yet.
-                                If (_decimalPlaces = 0) Then
-                                    _decimalPlaces = 1
-                                    _detailRows(_decimalPlaces).Action = 1
-                                    _detailRows(_decimalPlaces).Varin = 1
-                                    _detailRows(_decimalPlaces).LogLike = _model.Variance
-                                    _detailRows(_decimalPlaces).MX = 1
-                                    _detailRows(_decimalPlaces).NumTerms = 1
+                                If (_stepCount = 0) Then
+                                    _stepCount = 1
+                                    _detailRows(_stepCount).Action = 1
+                                    _detailRows(_stepCount).Varin = 1
+                                    _detailRows(_stepCount).LogLike = _model.Variance
+                                    _detailRows(_stepCount).MX = 1
+                                    _detailRows(_stepCount).NumTerms = 1
 
                                     _poissonSummaries(1).LogLike = _model.Variance
                                     _poissonSummaries(1).NumTerms = 1
@@ -139,8 +139,8 @@ Namespace Reporting
 
                             ' Strict comparison means that on a tie the term with the lower index
                             ' is kept.
-                            If (_confidenceLevel < _secondarySubModel.LogLike) Then
-                                _confidenceLevel = _secondarySubModel.LogLike
+                            If (_bestLogLike < _secondarySubModel.LogLike) Then
+                                _bestLogLike = _secondarySubModel.LogLike
                                 _columnCount = TermIndex
 
                                 _poissonSummaries(_rowOffset).LogLike = _secondarySubModel.LogLike
@@ -160,16 +160,16 @@ Namespace Reporting
                     End If
 
                     ' Add the X that most increases the log likelihood to the submodel
-                    _decimalPlaces = _decimalPlaces + 1
-                    If (_decimalPlaces > _classCount) Then
-                        _classCount = _classCount + 50
-                        ReDim Preserve _detailRows(_classCount)
+                    _stepCount = _stepCount + 1
+                    If (_stepCount > _detailCapacity) Then
+                        _detailCapacity = _detailCapacity + 50
+                        ReDim Preserve _detailRows(_detailCapacity)
                     End If
-                    _detailRows(_decimalPlaces).Action = 1
-                    _detailRows(_decimalPlaces).Varin = _columnCount
-                    _detailRows(_decimalPlaces).LogLike = _confidenceLevel
-                    _detailRows(_decimalPlaces).MX = _tertiarySubModel.NumActiveXs
-                    _detailRows(_decimalPlaces).NumTerms = _rowOffset
+                    _detailRows(_stepCount).Action = 1
+                    _detailRows(_stepCount).Varin = _columnCount
+                    _detailRows(_stepCount).LogLike = _bestLogLike
+                    _detailRows(_stepCount).MX = _tertiarySubModel.NumActiveXs
+                    _detailRows(_stepCount).NumTerms = _rowOffset
 
                     _rowCount = _columnCount
                     _model.XIncludedInSub(_columnCount) = 1
@@ -180,12 +180,12 @@ Namespace Reporting
                     ' improving swap.
                     If (_secondarySubModel.NumActiveXs > _model.ModelType.Intercept + 1) And _model.Shift = 2 Then
                         Do
-                            _precisionDigits = 0
+                            _repeatSearch = 0
                             For _gridLines = _model.ModelType.Intercept + 1 To _model.ModelType.NumTerms
                                 If (LogLinearModelHelpers.IsTermSplittable(_gridLines, _model.PeriodNumber, _model.ModelType, _model.XIncludedInSub) = 1) Then
                                     ' A nonzero value marks that a replacement term was entered,
                                     ' so the dropped term stays out.
-                                    _legendPosition = 0 ' Set this flag to indicate that a second X was not entered.
+                                    _secondTermEntered = 0 ' Set this flag to indicate that a second X was not entered.
                                     _model.XIncludedInSub(_gridLines) = 0  'Just dropped the X
                                     For _recordIndex = _model.ModelType.Intercept + 1 To _model.ModelType.NumTerms
                                         If (LogLinearModelHelpers.IsTermReadyToAdd(_recordIndex, _model.PeriodNumber, _model.ModelType, _model.XIncludedInSub) = 1 And _recordIndex <> _gridLines) Then
@@ -198,29 +198,29 @@ Namespace Reporting
 
                                             ' The first swap that beats the best is kept, and the
                                             ' scan for replacements for this dropped term ends.
-                                            If (_confidenceLevel < _secondarySubModel.LogLike) Then
+                                            If (_bestLogLike < _secondarySubModel.LogLike) Then
                                                 ' Store new best two X result
                                                 _tertiarySubModel = CType(_secondarySubModel.Clone(), FENBEFEN.PRSubModelType)
 
-                                                _confidenceLevel = _secondarySubModel.LogLike
-                                                _legendPosition = _recordIndex
-                                                _precisionDigits = 1
+                                                _bestLogLike = _secondarySubModel.LogLike
+                                                _secondTermEntered = _recordIndex
+                                                _repeatSearch = 1
 
                                                 _poissonSummaries(_rowOffset).LogLike = _secondarySubModel.LogLike
                                                 _poissonSummaries(_rowOffset).NumTerms = _rowOffset
                                                 _poissonSummaries(_rowOffset).NumXs = _secondarySubModel.NumActiveXs
 
-                                                _decimalPlaces = _decimalPlaces + 1
-                                                If (_decimalPlaces > _classCount) Then
-                                                    _classCount = _classCount + 50
-                                                    ReDim Preserve _detailRows(_classCount)
+                                                _stepCount = _stepCount + 1
+                                                If (_stepCount > _detailCapacity) Then
+                                                    _detailCapacity = _detailCapacity + 50
+                                                    ReDim Preserve _detailRows(_detailCapacity)
                                                 End If
-                                                _detailRows(_decimalPlaces).Action = 2
-                                                _detailRows(_decimalPlaces).Varin = _recordIndex
-                                                _detailRows(_decimalPlaces).VarOut = _gridLines
-                                                _detailRows(_decimalPlaces).LogLike = _secondarySubModel.LogLike
-                                                _detailRows(_decimalPlaces).MX = _secondarySubModel.NumActiveXs
-                                                _detailRows(_decimalPlaces).NumTerms = _rowOffset
+                                                _detailRows(_stepCount).Action = 2
+                                                _detailRows(_stepCount).Varin = _recordIndex
+                                                _detailRows(_stepCount).VarOut = _gridLines
+                                                _detailRows(_stepCount).LogLike = _secondarySubModel.LogLike
+                                                _detailRows(_stepCount).MX = _secondarySubModel.NumActiveXs
+                                                _detailRows(_stepCount).NumTerms = _rowOffset
                                                 Exit For
                                             End If
 
@@ -232,22 +232,22 @@ Namespace Reporting
                                     Next
                                     ' No replacement improved the fit, so the dropped term is put
                                     ' back.
-                                    If (_legendPosition = 0) Then
+                                    If (_secondTermEntered = 0) Then
                                         _model.XIncludedInSub(_gridLines) = 1
                                     End If
                                 End If
                             Next
-                        Loop Until (_precisionDigits <> 1)
+                        Loop Until (_repeatSearch <> 1)
 
                     End If
-                    _secondarySubModel.LLBest = _confidenceLevel
+                    _secondarySubModel.LLBest = _bestLogLike
                 Next
 
                 ' Refit the best model so the final iterations and log likelihood come from it.
                 _secondarySubModel = CType(_tertiarySubModel.Clone(), FENBEFEN.PRSubModelType)
                 Call ModelFitter.Fit(_model, _secondarySubModel, Rows, _panelForm)
                 _subModel = CType(_secondarySubModel.Clone(), FENBEFEN.PRSubModelType)
-                _subModel.LLBest = _confidenceLevel
+                _subModel.LLBest = _bestLogLike
 
                 _model.Iterations2 = _subModel.Iterations
                 _model.Lower = _subModel.LogLike

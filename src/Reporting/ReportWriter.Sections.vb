@@ -95,33 +95,33 @@ Namespace Reporting
                 ' Index 0 is unused.
                 ReDim RowValues(4)
                 ' Zero marks the row as skipped. A branch that fills the row sets it to
-                ' ActiveIndex, which then indexes _scales.
+                ' ActiveIndex, which then indexes _minimums.
                 _activeIndex = 0
 
                 If ActiveIndex <= _model.Rounds Then
                     RowValues(1) = _model.ModelType.Vars(ActiveIndex).VarName
-                    RowValues(2) = ValueFormatter.FormatValue(_lowerLimits(ActiveIndex) / _model.Kappa, _formatStrings(12))
+                    RowValues(2) = ValueFormatter.FormatValue(_weightedSums(ActiveIndex) / _model.Kappa, _formatStrings(12))
                     _activeIndex = ActiveIndex
                 ElseIf ActiveIndex = _model.Rounds + 1 Then
                     RowValues(1) = _model.ModelType.Vars(_model.Attempts).VarName
-                    RowValues(2) = ValueFormatter.FormatValue(_lowerLimits(ActiveIndex) / _model.Kappa, _formatStrings(12))
+                    RowValues(2) = ValueFormatter.FormatValue(_weightedSums(ActiveIndex) / _model.Kappa, _formatStrings(12))
                     _activeIndex = ActiveIndex
                 ElseIf ActiveIndex = _model.Rounds + 2 Then
                     If _model.Groups > 0 Then
                         RowValues(1) = _model.ModelType.Vars(_model.Stage).VarName
                         ' This row is scaled by Iterations2, not Kappa.
-                        RowValues(2) = ValueFormatter.FormatValue(_lowerLimits(ActiveIndex) / _model.Iterations2, _formatStrings(12))
+                        RowValues(2) = ValueFormatter.FormatValue(_weightedSums(ActiveIndex) / _model.Iterations2, _formatStrings(12))
                         _activeIndex = ActiveIndex
                     End If
                 ElseIf _model.BatchSize > 0 Then
                     RowValues(1) = _model.ModelType.Vars(_model.Repeats).VarName
-                    RowValues(2) = ValueFormatter.FormatValue(_lowerLimits(ActiveIndex) / _model.Kappa, _formatStrings(12))
+                    RowValues(2) = ValueFormatter.FormatValue(_weightedSums(ActiveIndex) / _model.Kappa, _formatStrings(12))
                     _activeIndex = ActiveIndex
                 End If
 
                 If _activeIndex > 0 Then
-                    RowValues(3) = ValueFormatter.FormatValue(_scales(_activeIndex), _formatStrings(12))
-                    RowValues(4) = ValueFormatter.FormatValue(_offsets(ActiveIndex), _formatStrings(12))
+                    RowValues(3) = ValueFormatter.FormatValue(_minimums(_activeIndex), _formatStrings(12))
+                    RowValues(4) = ValueFormatter.FormatValue(_maximums(ActiveIndex), _formatStrings(12))
                     ReportPrinter.WriteCells(RowValues(1), 0, RowValues(2), FieldWidth, RowValues(3), FieldWidth, RowValues(4), FieldWidth, Header)
                 End If
             Next

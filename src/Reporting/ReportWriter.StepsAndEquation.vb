@@ -2,15 +2,15 @@ Namespace Reporting
     Partial Friend NotInheritable Class ReportWriter
 
         ''' <summary>
-        ''' Writes one row per step from _detailRows(1) to _detailRows(_decimalPlaces). Headings
+        ''' Writes one row per step from _detailRows(1) to _detailRows(_stepCount). Headings
         ''' repeat each time _linesOnPage is zero.
         ''' </summary>
         Private Sub WriteDetailReport()
-            ReportSettings.PageLayout.OutputWidth = 7 + _decimalPlaces
+            ReportSettings.PageLayout.OutputWidth = 7 + _stepCount
             _linesOnPage = 0
             ReportPrinter.AddSectionEntry(15, 15, _sectionCount, _sections)
             Header.FirstSectionTitle = 1
-            For ActiveIndex = 1 To _decimalPlaces
+            For ActiveIndex = 1 To _stepCount
                 If _linesOnPage = 0 Then
                     Header.TitleRuler = _rulers(1)
                     ReportPrinter.WriteTitleBlock(Header)
@@ -53,7 +53,7 @@ Namespace Reporting
                 ReportPrinter.WriteRow(RowValues(1), 0, RowValues(2), 0, RowValues(3), FieldWidth, RowValues(4), FieldWidth, RowValues(5), 0, RowValues(6), FieldWidth, RowValues(7), 0, RowValues(8), 0, Header)
                 ' Setting the count to zero makes the next row start a new page with headings. It
                 ' also resets after the last row, so the next report begins fresh.
-                If (_linesOnPage = ReportSettings.PageLayout.PageLimit) Or (ActiveIndex = _decimalPlaces) Then _linesOnPage = 0
+                If (_linesOnPage = ReportSettings.PageLayout.PageLimit) Or (ActiveIndex = _stepCount) Then _linesOnPage = 0
             Next
             ReportPrinter.WriteSectionBreaks(Header)
         End Sub
@@ -109,21 +109,21 @@ Namespace Reporting
         ''' with its notes.
         ''' </summary>
         Private Sub BuildCoefficientLabels()
-            _outputTitle = ""
+            _betaText = ""
             For ActiveIndex = 1 To _subModel.NumActiveXs
                 ' When the model has an intercept, the first coefficient stands alone without a
                 ' label.
                 If (ActiveIndex = 1) And (_model.ModelType.Intercept = 1) Then
-                    _outputTitle = Trim(CStr(_subModel.Beta(ActiveIndex)))
+                    _betaText = Trim(CStr(_subModel.Beta(ActiveIndex)))
                 Else
                     ' The first term written gets no joining text before it.
-                    If (Len(_outputTitle) = 0) Then
-                        _outputTitle = Trim(CStr(_subModel.Beta(ActiveIndex))) & StringTable.GetString(193246) & _model.ModelType.df(_subModel.IXD(ActiveIndex)).Label
+                    If (Len(_betaText) = 0) Then
+                        _betaText = Trim(CStr(_subModel.Beta(ActiveIndex))) & StringTable.GetString(193246) & _model.ModelType.df(_subModel.IXD(ActiveIndex)).Label
                     Else
                         ' Only non-negative coefficients get this extra string. CStr already puts
                         ' a minus sign in front of negative values.
-                        If _subModel.Beta(ActiveIndex) >= 0 Then _outputTitle = _outputTitle & StringTable.GetString(959485)
-                        _outputTitle = _outputTitle & StringTable.GetString(50054) & Trim(CStr(_subModel.Beta(ActiveIndex))) & StringTable.GetString(193246) & _model.ModelType.df(_subModel.IXD(ActiveIndex)).Label
+                        If _subModel.Beta(ActiveIndex) >= 0 Then _betaText = _betaText & StringTable.GetString(959485)
+                        _betaText = _betaText & StringTable.GetString(50054) & Trim(CStr(_subModel.Beta(ActiveIndex))) & StringTable.GetString(193246) & _model.ModelType.df(_subModel.IXD(ActiveIndex)).Label
                     End If
                 End If
             Next
@@ -138,8 +138,8 @@ Namespace Reporting
             ReportPrinter.ApplyFormatting(Header, 0, 0)
             ReportPrinter.WriteCells(_model.ModelType.VLab(_model.Attempts) + StringTable.GetString(512827), 0, Header)
             ' Wrapping is added after the loop, so an empty equation is still wrapped.
-            _outputTitle = StringTable.GetString(959490) + _outputTitle + StringTable.GetString(561758)
-            ReportPrinter.WriteCells(_outputTitle, 0, Header)
+            _betaText = StringTable.GetString(959490) + _betaText + StringTable.GetString(561758)
+            ReportPrinter.WriteCells(_betaText, 0, Header)
             ReportPrinter.WriteBlankLine(Header)
             ReportPrinter.WriteCells(StringTable.GetString(959501), 0, Header)
             ReportPrinter.WriteCells(StringTable.GetString(959542), 0, Header)
@@ -147,7 +147,7 @@ Namespace Reporting
             ReportPrinter.WriteCells(StringTable.GetString(959952), 0, Header)
             ReportPrinter.WriteSectionBreaks(Header)
             ' Cleared so the equation text is not carried into later output.
-            _outputTitle = ""
+            _betaText = ""
         End Sub
 
     End Class

@@ -12,7 +12,7 @@ Friend NotInheritable Partial Class ReportWriter
     Private _columnCount As Integer
     'Input Variables
     Private LogLikeDifference As Double
-    Private _powerTarget As Double
+    Private _chiSquarePValue As Double
     ''' <summary>
     ''' Arrays declared with empty parentheses are Nothing until ReDim or assignment gives them
     ''' storage. Code that reads them before that gets a null reference.
@@ -22,7 +22,7 @@ Friend NotInheritable Partial Class ReportWriter
     Private _factorLevels() As Factors.FactorType
     'Calculation Variables
     Private FieldWidth As Integer
-    Private _replicateCount As Integer
+    Private _decimalsChoice As Integer
     Private _formatStrings() As String
     Private _sampleSizeMin As Integer
     Private _sampleSizeMax As Integer
@@ -30,8 +30,8 @@ Friend NotInheritable Partial Class ReportWriter
     Private _pivotValue As Double
     Private _extraGap As Double
     Private DegreesOfFreedom As Double
-    Private _iterationLimit As Integer
-    Private _safeDivisor As Double
+    Private _dfIndex As Integer
+    Private _weight As Double
 
     'Menu Variables
     Private _panelForm As FENBEFEN.PanelFrm
@@ -46,13 +46,13 @@ Friend NotInheritable Partial Class ReportWriter
     ''' leading underscore, so setting one leaves the other unchanged.
     ''' </summary>
     Private _activeIndex As Integer
-    Private _plotHeight As Integer
+    Private _readStatus As Integer
     Private _primaryPlotInput As ReportTypes.ScatPlotInType
     Private _secondaryPlotInput As ReportTypes.ScatPlotInType
     Private _markerSize As Integer
     Private _gridLines As Integer
-    Private _decimalPlaces As Integer
-    Private _pageCount As Integer
+    Private _stepCount As Integer
+    Private _factorSlot As Integer
     Private ColumnIndex As Integer
     Private _startRow As Integer
     Private _endRow As Integer
@@ -63,14 +63,14 @@ Friend NotInheritable Partial Class ReportWriter
     ''' This starts at zero like the other Integer fields. It holds no value of its own until code
     ''' sets it.
     ''' </summary>
-    Private _seedValue As Integer
+    Private _dataRowIndex As Integer
 
 
     'Common Regression Variables
     Private _coefficients() As Double
     Private _linesOnPage As Integer
-    Private _confidenceLevel As Double
-    Private _correlation As Double
+    Private _bestLogLike As Double
+    Private _logCoefficient As Double
     ''' <summary>
     ''' This is declared apart from _expectedValues. The two are distinct fields, and the code here
     ''' does not tie their contents together.
@@ -78,15 +78,15 @@ Friend NotInheritable Partial Class ReportWriter
     Private _expectedValues2() As Double
     Private _groupCount As Integer
     Private _expLimit As Double
-    Private _offsets() As Double
-    Private _classCount As Integer
-    Private _bootstrapReps As Integer
+    Private _maximums() As Double
+    Private _detailCapacity As Integer
+    Private _recordCount As Integer
     ''' <summary>
     ''' String fields start as Nothing until assigned.
     ''' </summary>
-    Private _outputTitle As String
-    Private _lowerLimits() As Double
-    Private _scales() As Double
+    Private _betaText As String
+    Private _weightedSums() As Double
+    Private _minimums() As Double
     Private _subModel As FENBEFEN.PRSubModelType
     Private _secondarySubModel As FENBEFEN.PRSubModelType
     Private _tertiarySubModel As FENBEFEN.PRSubModelType
@@ -146,12 +146,12 @@ Friend NotInheritable Partial Class ReportWriter
     Private _secondaryPlotMaker As ReportTypes.ScatPlotMakeType
     Private LowerBound As Double
     Private _colorIndex As Integer
-    Private _fontSize As Integer
+    Private _writeTermSections As Integer
     'Residual Analysis Variables
     Private _logValues() As Double
     Private _orderIndices() As Integer
-    Private _precisionDigits As Integer
-    Private _legendPosition As Integer
+    Private _repeatSearch As Integer
+    Private _secondTermEntered As Integer
     Private _layoutOptions As ReportTypes.AxisSettingsType
     'Linkage Variables
     Private TermIndex As Integer
@@ -181,7 +181,7 @@ Friend NotInheritable Partial Class ReportWriter
     Private _stageCount As Integer
     Private _extraValues() As Object
     'Robust Regression Variables
-    Private _standardError As Double
+    Private _cellValue As Double
     'Lasso Regression Variables
     Private _blockingFactors() As Factors.FactorType
     Private _pValues() As Double
