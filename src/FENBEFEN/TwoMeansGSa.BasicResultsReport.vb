@@ -91,7 +91,7 @@ Partial Public NotInheritable Class TwoMeansGSa
                 j = j + 1
                 _rowValues(j) = ii.ToString()
                 j = j + 1
-                _rowValues(j) = ValueFormatter.FormatValue(.InfoPropsAct(ii), _notesText)
+                _rowValues(j) = ValueFormatter.FormatValue(.InfoPropsAct(ii), _infoFractionFormat)
                 j = j + 1
                 _rowValues(j) = ValueFormatter.FormatValue(.InfoVal(ii), _valueFormat)
                 j = j + 1

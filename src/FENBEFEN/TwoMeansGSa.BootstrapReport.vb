@@ -124,17 +124,17 @@ Partial Public NotInheritable Class TwoMeansGSa
 		
 		' CL_Type 0 selects one interval-method wording, and any other value selects the other.
 		If _looks(_currentIndex).T(0).Boot.CL_Type = 0 Then
-			_logPath = Reporting.StringTable.GetString(147311)
+			_clTypeLabel = Reporting.StringTable.GetString(147311)
 		Else
-			_logPath = Reporting.StringTable.GetString(928832)
+			_clTypeLabel = Reporting.StringTable.GetString(928832)
 		End If
 		' The note joins the method wording with the bootstrap sample count Nb.
-		_headerText = Reporting.StringTable.GetString(1316075) & _logPath & Reporting.StringTable.GetString(928943) & CStr(_looks(_currentIndex).T(0).Boot.Nb) & Reporting.StringTable.GetString(198807)
+		_headerText = Reporting.StringTable.GetString(1316075) & _clTypeLabel & Reporting.StringTable.GetString(928943) & CStr(_looks(_currentIndex).T(0).Boot.Nb) & Reporting.StringTable.GetString(198807)
 		Reporting.ReportPrinter.WriteCells(_headerText, 0, _report)
 		' These fields hold text only while the note is built, and they are emptied once it is
 		' written.
 		_headerText = ""
-		_logPath = ""
+		_clTypeLabel = ""
 		
 		Reporting.ReportPrinter.WriteBlankLine(_report)
 		Reporting.ReportPrinter.WriteBlankLine(_report)

@@ -110,8 +110,8 @@ Partial Public NotInheritable Class TwoMeansGSa
 
             If .M1.N > 0 And .M2.N > 0 Then
 
-                .MW.VarName(1) = _authorName
-                .MW.VarName(2) = _companyName
+                .MW.VarName(1) = _groupOneName
+                .MW.VarName(2) = _groupTwoName
                 ' MCP needs as many columns as the larger group holds.
                 If .M1.N < .M2.N Then
                     _maxObservations = CInt(.M2.N)
@@ -270,10 +270,10 @@ Partial Public NotInheritable Class TwoMeansGSa
                         _boxPlotSpec.SPL.Labels.Y = ColumnWriter.GetFactorLabel(_allFactors(_anchorIndex), _factorCursor, 0)
                         _boxPlotSpec.SPL.Labels.X = StringTable.GetString(26420)
 
-                        _boxPlotSpec.SPL.GroupName(1) = _authorName
-                        _boxPlotSpec.SPL.GroupName(2) = _companyName
-                        _boxPlotSpec.SPL.Grp1Name(1) = _authorName
-                        _boxPlotSpec.SPL.Grp1Name(2) = _companyName
+                        _boxPlotSpec.SPL.GroupName(1) = _groupOneName
+                        _boxPlotSpec.SPL.GroupName(2) = _groupTwoName
+                        _boxPlotSpec.SPL.Grp1Name(1) = _groupOneName
+                        _boxPlotSpec.SPL.Grp1Name(2) = _groupTwoName
                     End If
                     _boxPlotSpec.SPL.Labels.YVar = _boxPlotSpec.SPL.Labels.Y
                     _boxPlotSpec.SPL.Labels.XVar = _boxPlotSpec.SPL.Labels.X

@@ -145,28 +145,28 @@ Partial Public NotInheritable Class TwoMeansGSa
 				' Looks not yet reached, looks past _lookLimit, and any row when lookIndex is 0
 				' show only boundaries and information fraction, with no Z or decision.
 				If lookIndex = 0 Or look > lookIndex Or look > _lookLimit Then
-					_rowValues(1) = ValueFormatter.FormatValue(.BE.LoBndZ(look), _fontName)
-					_rowValues(2) = ValueFormatter.FormatValue(.BE.HiBndZ(look), _fontName)
-					_rowValues(3) = ValueFormatter.FormatValue(.BH.LoBndZ(look), _fontName)
-					_rowValues(4) = ValueFormatter.FormatValue(.BH.HiBndZ(look), _fontName)
-					_rowValues(5) = ValueFormatter.FormatValue(.BFE.LoBndZ(look), _fontName)
-					_rowValues(6) = ValueFormatter.FormatValue(.BFE.HiBndZ(look), _fontName)
-					_rowValues(7) = ValueFormatter.FormatValue(.BFH.LoBndZ(look), _fontName)
-					_rowValues(8) = ValueFormatter.FormatValue(.BFH.HiBndZ(look), _fontName)
-					_rowValues(12) = ValueFormatter.FormatValue(.InfoPropsAct(look), _notesText)
+					_rowValues(1) = ValueFormatter.FormatValue(.BE.LoBndZ(look), _boundFormat)
+					_rowValues(2) = ValueFormatter.FormatValue(.BE.HiBndZ(look), _boundFormat)
+					_rowValues(3) = ValueFormatter.FormatValue(.BH.LoBndZ(look), _boundFormat)
+					_rowValues(4) = ValueFormatter.FormatValue(.BH.HiBndZ(look), _boundFormat)
+					_rowValues(5) = ValueFormatter.FormatValue(.BFE.LoBndZ(look), _boundFormat)
+					_rowValues(6) = ValueFormatter.FormatValue(.BFE.HiBndZ(look), _boundFormat)
+					_rowValues(7) = ValueFormatter.FormatValue(.BFH.LoBndZ(look), _boundFormat)
+					_rowValues(8) = ValueFormatter.FormatValue(.BFH.HiBndZ(look), _boundFormat)
+					_rowValues(12) = ValueFormatter.FormatValue(.InfoPropsAct(look), _infoFractionFormat)
 				Else
 					' The Z cell (index 11) is filled only when .Z is not the -1.7E+308 marker;
 					' otherwise it stays Nothing and prints empty.
-					If .Z <> -1.7E+308 Then _rowValues(11) = ValueFormatter.FormatValue(_looks(look).Z, _fileName)
-					_rowValues(1) = ValueFormatter.FormatValue(.BE.LoBndZ(look), _fontName)
-					_rowValues(2) = ValueFormatter.FormatValue(.BE.HiBndZ(look), _fontName)
-					_rowValues(3) = ValueFormatter.FormatValue(.BH.LoBndZ(look), _fontName)
-					_rowValues(4) = ValueFormatter.FormatValue(.BH.HiBndZ(look), _fontName)
-					_rowValues(5) = ValueFormatter.FormatValue(.BFE.LoBndZ(look), _fontName)
-					_rowValues(6) = ValueFormatter.FormatValue(.BFE.HiBndZ(look), _fontName)
-					_rowValues(7) = ValueFormatter.FormatValue(.BFH.LoBndZ(look), _fontName)
-					_rowValues(8) = ValueFormatter.FormatValue(.BFH.HiBndZ(look), _fontName)
-					_rowValues(12) = ValueFormatter.FormatValue(.InfoPropsAct(look), _notesText)
+					If .Z <> -1.7E+308 Then _rowValues(11) = ValueFormatter.FormatValue(_looks(look).Z, _zFormat)
+					_rowValues(1) = ValueFormatter.FormatValue(.BE.LoBndZ(look), _boundFormat)
+					_rowValues(2) = ValueFormatter.FormatValue(.BE.HiBndZ(look), _boundFormat)
+					_rowValues(3) = ValueFormatter.FormatValue(.BH.LoBndZ(look), _boundFormat)
+					_rowValues(4) = ValueFormatter.FormatValue(.BH.HiBndZ(look), _boundFormat)
+					_rowValues(5) = ValueFormatter.FormatValue(.BFE.LoBndZ(look), _boundFormat)
+					_rowValues(6) = ValueFormatter.FormatValue(.BFE.HiBndZ(look), _boundFormat)
+					_rowValues(7) = ValueFormatter.FormatValue(.BFH.LoBndZ(look), _boundFormat)
+					_rowValues(8) = ValueFormatter.FormatValue(.BFH.HiBndZ(look), _boundFormat)
+					_rowValues(12) = ValueFormatter.FormatValue(.InfoPropsAct(look), _infoFractionFormat)
 					Dim Text As String = StringTable.GetString(1321688)
 					' The default text is replaced only when both lookIndex and look have reached
 					' _sectionCount2; a boundary crossing below overrides either text.

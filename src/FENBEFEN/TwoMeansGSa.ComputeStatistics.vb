@@ -44,10 +44,10 @@ Partial Public NotInheritable Class TwoMeansGSa
         HypothesisTests.ResetTwoMeansResult(_looks(_currentIndex).TT)
 
         _labelOne = ColumnWriter.GetFactorTitle(_allFactors(_anchorIndex), _factorCursor, 0)
-        _authorName = ColumnWriter.FormatLevels(_columnCount, _breakParms, _factorList, _cellValues, _factorCursor, _flagCount)
-        _companyName = ColumnWriter.FormatLevels(_groupTwoCode, _breakParms, _factorList, _cellValues, _factorCursor, _flagCount)
-        _dataSource = _labelOne & StringTable.GetString(926351) & _authorName
-        _dataTag = _labelOne & StringTable.GetString(926351) & _companyName
+        _groupOneName = ColumnWriter.FormatLevels(_groupOneCode, _breakParms, _factorList, _cellValues, _factorCursor, _flagCount)
+        _groupTwoName = ColumnWriter.FormatLevels(_groupTwoCode, _breakParms, _factorList, _cellValues, _factorCursor, _flagCount)
+        _dataSource = _labelOne & StringTable.GetString(926351) & _groupOneName
+        _dataTag = _labelOne & StringTable.GetString(926351) & _groupTwoName
 
         Diff = 0
         ' The first pass keeps in Diff the largest value seen in either group where the grouping
@@ -61,9 +61,9 @@ Partial Public NotInheritable Class TwoMeansGSa
             End If
             If FilterEngine.IsRowAllowed(_currentRow) Then
                 'call break subroutine here!
-                _rowCount = ColumnWriter.GetBreakGroup(_currentRow, _breakParms, _factorList, _cellValues)
+                _rowGroup = ColumnWriter.GetBreakGroup(_currentRow, _breakParms, _factorList, _cellValues)
 
-                If _rowCount = _columnCount Or _rowCount = _groupTwoCode Then
+                If _rowGroup = _groupOneCode Or _rowGroup = _groupTwoCode Then
 
                     _factorCell1.Row = _currentRow
                     _currentValue = CellWriter.GetCellValue(_factorCell1)
@@ -84,10 +84,10 @@ Partial Public NotInheritable Class TwoMeansGSa
                 NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & _currentRow)
             End If
             If FilterEngine.IsRowAllowed(_currentRow) Then
-                _rowCount = ColumnWriter.GetBreakGroup(_currentRow, _breakParms, _factorList, _cellValues)
+                _rowGroup = ColumnWriter.GetBreakGroup(_currentRow, _breakParms, _factorList, _cellValues)
                 'this if statement looks in the first file in the database if it fits
                 'in the group id the make sure its stored in the first file in the database
-                If _rowCount = _columnCount Then
+                If _rowGroup = _groupOneCode Then
 
                     _factorCell1.Row = _currentRow
                     _currentValue = CellWriter.GetCellValue(_factorCell1)
@@ -113,7 +113,7 @@ Partial Public NotInheritable Class TwoMeansGSa
                     End If
                 End If
 
-                If _rowCount = _groupTwoCode Then
+                If _rowGroup = _groupTwoCode Then
                     _factorCell1.Row = _currentRow
                     _currentValue = CellWriter.GetCellValue(_factorCell1)
 

@@ -132,27 +132,27 @@ Partial Public NotInheritable Class TwoMeansGSa
             End If
 
             ' Every branch fills columns 1 to 6 in the same order with the same formats. The
-            ' information fraction uses _notesText, incremental and cumulative spent use
-            ' _spentFormat, the nominal level uses _colorName, and incremental and cumulative
-            ' percent use _lineStyle. Keep that order so values stay under the headings built from
+            ' information fraction uses _infoFractionFormat, incremental and cumulative spent use
+            ' _spentFormat, the nominal level uses _nominalLevelFormat, and incremental and cumulative
+            ' percent use _spentPercentFormat. Keep that order so values stay under the headings built from
             ' FSw, Cc and Cd.
             Select Case _looks(0).GSDesign
                 Case Is = 1
                     'levels specified without IU or HU
-                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _notesText)
+                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _infoFractionFormat)
                     _rowValues(2) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.LoSpentInc(j), _spentFormat)
                     _rowValues(3) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.LoSpentCum(j), _spentFormat)
-                    _rowValues(4) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.NominalLevel(j), _colorName)
-                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.LoSpentPctInc(j), _lineStyle)
-                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.LoSpentPctCum(j), _lineStyle)
+                    _rowValues(4) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.NominalLevel(j), _nominalLevelFormat)
+                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.LoSpentPctInc(j), _spentPercentFormat)
+                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.LoSpentPctCum(j), _spentPercentFormat)
                 Case Is = 2
                     'levels specified with IU or HU only
-                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _notesText)
+                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _infoFractionFormat)
                     _rowValues(2) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentInc(j), _spentFormat)
                     _rowValues(3) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentCum(j), _spentFormat)
-                    _rowValues(4) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.NominalLevel(j), _colorName)
-                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentPctInc(j), _lineStyle)
-                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentPctCum(j), _lineStyle)
+                    _rowValues(4) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.NominalLevel(j), _nominalLevelFormat)
+                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentPctInc(j), _spentPercentFormat)
+                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentPctCum(j), _spentPercentFormat)
                 Case Is = 3
                     ' The test direction decides which side's spending is shown. With direction 1
                     ' the BE boundary reports its Hi arrays and the BH boundary its Lo arrays;
@@ -162,21 +162,21 @@ Partial Public NotInheritable Class TwoMeansGSa
                         Case 1
                             Select Case OneOrTwo
                                 Case 1
-                                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _notesText)
+                                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _infoFractionFormat)
                                     _rowValues(2) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.HiSpentInc(j), _spentFormat)
                                     _rowValues(3) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.HiSpentCum(j), _spentFormat)
-                                    _rowValues(4) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.NominalLevel(j), _colorName)
-                                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.HiSpentPctInc(j), _lineStyle)
-                                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.HiSpentPctCum(j), _lineStyle)
+                                    _rowValues(4) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.NominalLevel(j), _nominalLevelFormat)
+                                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.HiSpentPctInc(j), _spentPercentFormat)
+                                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.HiSpentPctCum(j), _spentPercentFormat)
                                 Case 2
-                                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _notesText)
+                                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _infoFractionFormat)
                                     _rowValues(2) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.LoSpentInc(j), _spentFormat)
                                     _rowValues(3) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.LoSpentCum(j), _spentFormat)
-                                    _rowValues(4) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.NominalLevel(j), _colorName)
-                                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.LoSpentPctInc(j), _lineStyle)
-                                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.LoSpentPctCum(j), _lineStyle)
+                                    _rowValues(4) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.NominalLevel(j), _nominalLevelFormat)
+                                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.LoSpentPctInc(j), _spentPercentFormat)
+                                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.LoSpentPctCum(j), _spentPercentFormat)
                                 Case 3
-                                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _notesText)
+                                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _infoFractionFormat)
                                     _rowValues(2) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentInc(j), _spentFormat)
                                     _rowValues(3) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentCum(j), _spentFormat)
                                     ' For the combined table the nominal level column holds a
@@ -190,27 +190,27 @@ Partial Public NotInheritable Class TwoMeansGSa
                                         Case Else
                                             _rowValues(4) = ""
                                     End Select
-                                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentPctInc(j), _lineStyle)
-                                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentPctCum(j), _lineStyle)
+                                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentPctInc(j), _spentPercentFormat)
+                                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentPctCum(j), _spentPercentFormat)
                             End Select
                         Case 0
                             Select Case OneOrTwo
                                 Case 1
-                                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _notesText)
+                                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _infoFractionFormat)
                                     _rowValues(2) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.LoSpentInc(j), _spentFormat)
                                     _rowValues(3) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.LoSpentCum(j), _spentFormat)
-                                    _rowValues(4) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.NominalLevel(j), _colorName)
-                                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.LoSpentPctInc(j), _lineStyle)
-                                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.LoSpentPctCum(j), _lineStyle)
+                                    _rowValues(4) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.NominalLevel(j), _nominalLevelFormat)
+                                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.LoSpentPctInc(j), _spentPercentFormat)
+                                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.LoSpentPctCum(j), _spentPercentFormat)
                                 Case 2
-                                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _notesText)
+                                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _infoFractionFormat)
                                     _rowValues(2) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.HiSpentInc(j), _spentFormat)
                                     _rowValues(3) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.HiSpentCum(j), _spentFormat)
-                                    _rowValues(4) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.NominalLevel(j), _colorName)
-                                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.HiSpentPctInc(j), _lineStyle)
-                                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.HiSpentPctCum(j), _lineStyle)
+                                    _rowValues(4) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.NominalLevel(j), _nominalLevelFormat)
+                                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.HiSpentPctInc(j), _spentPercentFormat)
+                                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.HiSpentPctCum(j), _spentPercentFormat)
                                 Case 3
-                                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _notesText)
+                                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _infoFractionFormat)
                                     _rowValues(2) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentInc(j), _spentFormat)
                                     _rowValues(3) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentCum(j), _spentFormat)
                                     Select Case j
@@ -221,8 +221,8 @@ Partial Public NotInheritable Class TwoMeansGSa
                                         Case Else
                                             _rowValues(4) = ""
                                     End Select
-                                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentPctInc(j), _lineStyle)
-                                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentPctCum(j), _lineStyle)
+                                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentPctInc(j), _spentPercentFormat)
+                                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentPctCum(j), _spentPercentFormat)
                             End Select
                     End Select
                 Case Is = 4
@@ -232,31 +232,31 @@ Partial Public NotInheritable Class TwoMeansGSa
                         Case 1
                             Select Case OneOrTwo
                                 Case 0
-                                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _notesText)
+                                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _infoFractionFormat)
                                     _rowValues(2) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.HiSpentInc(j), _spentFormat)
                                     _rowValues(3) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.HiSpentCum(j), _spentFormat)
-                                    _rowValues(4) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.NominalLevel(j), _colorName)
-                                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.HiSpentPctInc(j), _lineStyle)
-                                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.HiSpentPctCum(j), _lineStyle)
+                                    _rowValues(4) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.NominalLevel(j), _nominalLevelFormat)
+                                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.HiSpentPctInc(j), _spentPercentFormat)
+                                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.HiSpentPctCum(j), _spentPercentFormat)
                             End Select
                         Case 0
                             Select Case OneOrTwo
                                 Case 0
-                                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _notesText)
+                                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _infoFractionFormat)
                                     _rowValues(2) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.LoSpentInc(j), _spentFormat)
                                     _rowValues(3) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.LoSpentCum(j), _spentFormat)
-                                    _rowValues(4) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.NominalLevel(j), _colorName)
-                                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.LoSpentPctInc(j), _lineStyle)
-                                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.LoSpentPctCum(j), _lineStyle)
+                                    _rowValues(4) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.NominalLevel(j), _nominalLevelFormat)
+                                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.LoSpentPctInc(j), _spentPercentFormat)
+                                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.LoSpentPctCum(j), _spentPercentFormat)
                             End Select
                     End Select
                 Case Is = 5
-                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _notesText)
+                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _infoFractionFormat)
                     _rowValues(2) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentInc(j), _spentFormat)
                     _rowValues(3) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentCum(j), _spentFormat)
-                    _rowValues(4) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.NominalLevel(j), _colorName)
-                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentPctInc(j), _lineStyle)
-                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentPctCum(j), _lineStyle)
+                    _rowValues(4) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.NominalLevel(j), _nominalLevelFormat)
+                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentPctInc(j), _spentPercentFormat)
+                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentPctCum(j), _spentPercentFormat)
                 Case Is = 6
                     ' Same mapping as design 3: the direction picks Hi or Lo arrays per boundary,
                     ' and OneOrTwo = 3 uses the BE totals with the nominal level cell filled only
@@ -265,21 +265,21 @@ Partial Public NotInheritable Class TwoMeansGSa
                         Case 1
                             Select Case OneOrTwo
                                 Case 1
-                                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _notesText)
+                                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _infoFractionFormat)
                                     _rowValues(2) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.HiSpentInc(j), _spentFormat)
                                     _rowValues(3) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.HiSpentCum(j), _spentFormat)
-                                    _rowValues(4) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.NominalLevel(j), _colorName)
-                                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.HiSpentPctInc(j), _lineStyle)
-                                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.HiSpentPctCum(j), _lineStyle)
+                                    _rowValues(4) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.NominalLevel(j), _nominalLevelFormat)
+                                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.HiSpentPctInc(j), _spentPercentFormat)
+                                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.HiSpentPctCum(j), _spentPercentFormat)
                                 Case 2
-                                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _notesText)
+                                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _infoFractionFormat)
                                     _rowValues(2) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.LoSpentInc(j), _spentFormat)
                                     _rowValues(3) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.LoSpentCum(j), _spentFormat)
-                                    _rowValues(4) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.NominalLevel(j), _colorName)
-                                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.LoSpentPctInc(j), _lineStyle)
-                                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.LoSpentPctCum(j), _lineStyle)
+                                    _rowValues(4) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.NominalLevel(j), _nominalLevelFormat)
+                                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.LoSpentPctInc(j), _spentPercentFormat)
+                                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.LoSpentPctCum(j), _spentPercentFormat)
                                 Case 3
-                                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _notesText)
+                                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _infoFractionFormat)
                                     _rowValues(2) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentInc(j), _spentFormat)
                                     _rowValues(3) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentCum(j), _spentFormat)
                                     Select Case j
@@ -290,27 +290,27 @@ Partial Public NotInheritable Class TwoMeansGSa
                                         Case Else
                                             _rowValues(4) = ""
                                     End Select
-                                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentPctInc(j), _lineStyle)
-                                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentPctCum(j), _lineStyle)
+                                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentPctInc(j), _spentPercentFormat)
+                                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentPctCum(j), _spentPercentFormat)
                             End Select
                         Case 0
                             Select Case OneOrTwo
                                 Case 1
-                                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _notesText)
+                                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _infoFractionFormat)
                                     _rowValues(2) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.LoSpentInc(j), _spentFormat)
                                     _rowValues(3) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.LoSpentCum(j), _spentFormat)
-                                    _rowValues(4) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.NominalLevel(j), _colorName)
-                                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.LoSpentPctInc(j), _lineStyle)
-                                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.LoSpentPctCum(j), _lineStyle)
+                                    _rowValues(4) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.NominalLevel(j), _nominalLevelFormat)
+                                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.LoSpentPctInc(j), _spentPercentFormat)
+                                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.LoSpentPctCum(j), _spentPercentFormat)
                                 Case 2
-                                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _notesText)
+                                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _infoFractionFormat)
                                     _rowValues(2) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.HiSpentInc(j), _spentFormat)
                                     _rowValues(3) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.HiSpentCum(j), _spentFormat)
-                                    _rowValues(4) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.NominalLevel(j), _colorName)
-                                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.HiSpentPctInc(j), _lineStyle)
-                                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.HiSpentPctCum(j), _lineStyle)
+                                    _rowValues(4) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.NominalLevel(j), _nominalLevelFormat)
+                                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.HiSpentPctInc(j), _spentPercentFormat)
+                                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BH.HiSpentPctCum(j), _spentPercentFormat)
                                 Case 3
-                                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _notesText)
+                                    _rowValues(1) = Reporting.ValueFormatter.FormatValue(_looks(II).InfoPropsAct(j), _infoFractionFormat)
                                     _rowValues(2) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentInc(j), _spentFormat)
                                     _rowValues(3) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentCum(j), _spentFormat)
                                     Select Case j
@@ -321,8 +321,8 @@ Partial Public NotInheritable Class TwoMeansGSa
                                         Case Else
                                             _rowValues(4) = ""
                                     End Select
-                                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentPctInc(j), _lineStyle)
-                                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentPctCum(j), _lineStyle)
+                                    _rowValues(5) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentPctInc(j), _spentPercentFormat)
+                                    _rowValues(6) = Reporting.ValueFormatter.FormatValue(_looks(II).BE.TotSpentPctCum(j), _spentPercentFormat)
                             End Select
                     End Select
             End Select

@@ -14,10 +14,10 @@ Partial Public NotInheritable Class TwoMeansGSa
         _factorCell2.VarNo = _allFactors(_factorIndex2).Var.VarNo
         _factorCell1.InternalType = Enums._InternalType.Numeric
         _factorCell2.InternalType = Enums._InternalType.Numeric
-        _authorName = ColumnWriter.GetFactorLabel(_allFactors(_anchorIndex), _factorCursor, 0)
-        _companyName = ColumnWriter.GetFactorLabel(_allFactors(_factorIndex2), _factorCursor, 0)
-        _dataSource = _authorName
-        _dataTag = _companyName
+        _groupOneName = ColumnWriter.GetFactorLabel(_allFactors(_anchorIndex), _factorCursor, 0)
+        _groupTwoName = ColumnWriter.GetFactorLabel(_allFactors(_factorIndex2), _factorCursor, 0)
+        _dataSource = _groupOneName
+        _dataTag = _groupTwoName
         ' ReDim without Preserve drops anything stored earlier for this look.
         ReDim _looks(_currentIndex).X1(_lastRow)
         ReDim _looks(_currentIndex).X2(_lastRow)

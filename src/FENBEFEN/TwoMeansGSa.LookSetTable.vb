@@ -100,7 +100,7 @@ Partial Public NotInheritable Class TwoMeansGSa
                 k = k + 1
                 _rowValues(k) = iBuffer.ToString
                 k = k + 1
-                _rowValues(k) = ValueFormatter.FormatValue(.InfoPropsAct(iBuffer), _notesText)
+                _rowValues(k) = ValueFormatter.FormatValue(.InfoPropsAct(iBuffer), _infoFractionFormat)
 
                 For j As Integer = 1 To 3
                     k = k + 1
@@ -110,7 +110,7 @@ Partial Public NotInheritable Class TwoMeansGSa
                         ' This is power spent at this look as a percent of the power at the last
                         ' look. For example, 0.4 of 0.8 gives 50. The guard above prevents
                         ' division by zero.
-                        _rowValues(k) = ValueFormatter.FormatValue(100 * .Del(j).PowerSpend(iBuffer) / .Del(j).PowerSpend(_sectionCount2), _lineStyle)
+                        _rowValues(k) = ValueFormatter.FormatValue(100 * .Del(j).PowerSpend(iBuffer) / .Del(j).PowerSpend(_sectionCount2), _spentPercentFormat)
                     End If
                 Next j
             End With

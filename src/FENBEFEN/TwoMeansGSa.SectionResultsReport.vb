@@ -113,12 +113,12 @@ Partial Public NotInheritable Class TwoMeansGSa
 				_rowValues(j) = i.ToString
 				j = j + 1
 				' This column always uses the proportions from look 0, whatever lookIndex is.
-				_rowValues(j) = ValueFormatter.FormatValue(_looks(0).InfoPropsAct(i), _notesText)
+				_rowValues(j) = ValueFormatter.FormatValue(_looks(0).InfoPropsAct(i), _infoFractionFormat)
 				' Only looks up to lookIndex have actual values. Later looks still advance j so
 				' the following columns keep their positions.
 				If i <= lookIndex Then
 					j = j + 1
-					_rowValues(j) = ValueFormatter.FormatValue(.InfoPropsAct(i), _notesText)
+					_rowValues(j) = ValueFormatter.FormatValue(.InfoPropsAct(i), _infoFractionFormat)
 				Else
 					j = j + 1
 				End If

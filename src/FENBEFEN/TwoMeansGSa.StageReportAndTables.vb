@@ -94,7 +94,7 @@ Partial Public NotInheritable Class TwoMeansGSa
 
                 LineCntr += 1
                 If .M1.N > 0 And .M2.N > 0 Then _
-                    _rowValues(LineCntr) = ValueFormatter.FormatValue(.PValueB, _labelFormat)
+                    _rowValues(LineCntr) = ValueFormatter.FormatValue(.PValueB, _probFormat)
 
             End With
             ' After the one data row is written, m is 1 for the caller.
@@ -128,27 +128,27 @@ Partial Public NotInheritable Class TwoMeansGSa
         Dim sTemp As Double
         Dim Diff0(_looks(0).NumStages) As Double
         Dim hTemp As Double
-        ReDim _timeValues(_looks(0).NumStages)
-        ReDim _sampleSizes(_looks(0).NumStages)
+        ReDim _cumulativeComplete(_looks(0).NumStages)
+        ReDim _completeIncrements(_looks(0).NumStages)
         sTemp = 0.0
         hTemp = 0.0
         ' sTemp and hTemp start at zero because they are passed by reference into the spending
         ' computation.
         Call BoundsSolver.ComputeSpending(_looks(0).NumStages, MeanStats.PctN, MeanStats.BndEffLw, MeanStats.BndEffUp, 0.0#, Effect, EffectTime, Diff0, sTemp, hTemp, _panel)
-        _timeValues(0) = 0.0
+        _cumulativeComplete(0) = 0.0
         Dim i As Integer
         For i = 1 To _looks(0).NumStages
             ' The increment for stage i is EffectTime(i) plus Diff0(i). Slot 0 of each array is
             ' the start and is not filled by this loop.
             PctComplete(i) = EffectTime(i) + Diff0(i)
 
-            ' _timeValues accumulates the increments. For example, increments 0.2 and 0.3 give
+            ' _cumulativeComplete accumulates the increments. For example, increments 0.2 and 0.3 give
             ' times 0.2 and 0.5.
-            _timeValues(i) = _timeValues(i - 1) + PctComplete(i)
+            _cumulativeComplete(i) = _cumulativeComplete(i - 1) + PctComplete(i)
 
             ' This recovers the per-stage increment from the cumulative times. With the example
             ' above it gives 0.2 and then 0.3.
-            _sampleSizes(i) = _timeValues(i) - _timeValues(i - 1)
+            _completeIncrements(i) = _cumulativeComplete(i) - _cumulativeComplete(i - 1)
         Next i
 
     End Sub

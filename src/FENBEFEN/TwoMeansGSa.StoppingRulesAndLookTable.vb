@@ -236,12 +236,12 @@ Namespace FENBEFEN
 								dProb = 1 - NormalDistribution.NormalCdf(.Del(.iDelRptId).EffBndUp(iR))
 						End Select
 						iwaR41 = iwaR41 + 1
-						_rowValues(iwaR41) = ValueFormatter.FormatValue(dProb, _colorName)
+						_rowValues(iwaR41) = ValueFormatter.FormatValue(dProb, _nominalLevelFormat)
 					Else
 						iwaR41 = iwaR41 + 1
 						' A Z equal to the marker leaves slot 2 unset for this row.
 						If _looks(iR).Z <> -1.7E+308 Then
-							_rowValues(iwaR41) = ValueFormatter.FormatValue(_looks(iR).Z, _fileName)
+							_rowValues(iwaR41) = ValueFormatter.FormatValue(_looks(iR).Z, _zFormat)
 						End If
 						Dim dProb As Double
 						dProb = -1.7E+308
@@ -256,7 +256,7 @@ Namespace FENBEFEN
 								dProb = 1 - NormalDistribution.NormalCdf(_looks(iR).Z)
 						End Select
 						iwaR41 = iwaR41 + 1
-						_rowValues(iwaR41) = ValueFormatter.FormatValue(dProb, _colorName)
+						_rowValues(iwaR41) = ValueFormatter.FormatValue(dProb, _nominalLevelFormat)
 						dProb = -1.7E+308
 						Select Case _looks(0).AlternativeHypo
 							Case 0 'two-sided
@@ -268,7 +268,7 @@ Namespace FENBEFEN
 								dProb = 1 - NormalDistribution.NormalCdf(.Del(.iDelRptId).EffBndUp(iR))
 						End Select
 						iwaR41 = iwaR41 + 1
-						_rowValues(iwaR41) = ValueFormatter.FormatValue(dProb, _colorName)
+						_rowValues(iwaR41) = ValueFormatter.FormatValue(dProb, _nominalLevelFormat)
 						Dim sDecision As String
 						sDecision = StringTable.GetString(1321688)
 						' The default decision changes only when both the look set and the row

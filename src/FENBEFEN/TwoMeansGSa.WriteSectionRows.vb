@@ -148,14 +148,14 @@ Partial Public NotInheritable Class TwoMeansGSa
                             Select Case TestPart
 
                                 Case 0
-                                    _rowValues(1) = ValueFormatter.FormatValue(_looks(dNum).InfoPropsAct(wk), _notesText)
+                                    _rowValues(1) = ValueFormatter.FormatValue(_looks(dNum).InfoPropsAct(wk), _infoFractionFormat)
                                     _rowValues(2) = ValueFormatter.FormatValue(_looks(dNum).BFE.LoSpentInc(wk), _spentFormat)
                                     _rowValues(3) = ValueFormatter.FormatValue(_looks(dNum).BFE.LoSpentCum(wk), _spentFormat)
-                                    _rowValues(5) = ValueFormatter.FormatValue(_looks(dNum).BFE.LoSpentPctInc(wk), _lineStyle)
-                                    _rowValues(6) = ValueFormatter.FormatValue(_looks(dNum).BFE.LoSpentPctCum(wk), _lineStyle)
+                                    _rowValues(5) = ValueFormatter.FormatValue(_looks(dNum).BFE.LoSpentPctInc(wk), _spentPercentFormat)
+                                    _rowValues(6) = ValueFormatter.FormatValue(_looks(dNum).BFE.LoSpentPctCum(wk), _spentPercentFormat)
                                     ' The array index, not the order of these lines, decides the
                                     ' column a value lands in.
-                                    _rowValues(4) = ValueFormatter.FormatValue(_looks(dNum).BFE.NominalLevel(wk), _colorName)
+                                    _rowValues(4) = ValueFormatter.FormatValue(_looks(dNum).BFE.NominalLevel(wk), _nominalLevelFormat)
 
                             End Select
 
@@ -165,12 +165,12 @@ Partial Public NotInheritable Class TwoMeansGSa
 
                                 Case 0
 
-                                    _rowValues(1) = ValueFormatter.FormatValue(_looks(dNum).InfoPropsAct(wk), _notesText)
+                                    _rowValues(1) = ValueFormatter.FormatValue(_looks(dNum).InfoPropsAct(wk), _infoFractionFormat)
                                     _rowValues(2) = ValueFormatter.FormatValue(_looks(dNum).BFE.HiSpentInc(wk), _spentFormat)
                                     _rowValues(3) = ValueFormatter.FormatValue(_looks(dNum).BFE.HiSpentCum(wk), _spentFormat)
-                                    _rowValues(5) = ValueFormatter.FormatValue(_looks(dNum).BFE.HiSpentPctInc(wk), _lineStyle)
-                                    _rowValues(6) = ValueFormatter.FormatValue(_looks(dNum).BFE.HiSpentPctCum(wk), _lineStyle)
-                                    _rowValues(4) = ValueFormatter.FormatValue(_looks(dNum).BFE.NominalLevel(wk), _colorName)
+                                    _rowValues(5) = ValueFormatter.FormatValue(_looks(dNum).BFE.HiSpentPctInc(wk), _spentPercentFormat)
+                                    _rowValues(6) = ValueFormatter.FormatValue(_looks(dNum).BFE.HiSpentPctCum(wk), _spentPercentFormat)
+                                    _rowValues(4) = ValueFormatter.FormatValue(_looks(dNum).BFE.NominalLevel(wk), _nominalLevelFormat)
 
                             End Select
 
@@ -178,12 +178,12 @@ Partial Public NotInheritable Class TwoMeansGSa
                 ' Total spending has no tail, so this design does not branch on test direction or
                 ' part.
                 Case 5
-                    _rowValues(1) = ValueFormatter.FormatValue(_looks(dNum).InfoPropsAct(wk), _notesText)
+                    _rowValues(1) = ValueFormatter.FormatValue(_looks(dNum).InfoPropsAct(wk), _infoFractionFormat)
                     _rowValues(2) = ValueFormatter.FormatValue(_looks(dNum).BFE.TotSpentInc(wk), _spentFormat)
                     _rowValues(3) = ValueFormatter.FormatValue(_looks(dNum).BFE.TotSpentCum(wk), _spentFormat)
-                    _rowValues(4) = ValueFormatter.FormatValue(_looks(dNum).BFE.NominalLevel(wk), _colorName)
-                    _rowValues(5) = ValueFormatter.FormatValue(_looks(dNum).BFE.TotSpentPctInc(wk), _lineStyle)
-                    _rowValues(6) = ValueFormatter.FormatValue(_looks(dNum).BFE.TotSpentPctCum(wk), _lineStyle)
+                    _rowValues(4) = ValueFormatter.FormatValue(_looks(dNum).BFE.NominalLevel(wk), _nominalLevelFormat)
+                    _rowValues(5) = ValueFormatter.FormatValue(_looks(dNum).BFE.TotSpentPctInc(wk), _spentPercentFormat)
+                    _rowValues(6) = ValueFormatter.FormatValue(_looks(dNum).BFE.TotSpentPctCum(wk), _spentPercentFormat)
                 Case 6
                     ' Part 2 reads BFH with the same swap as BFE: upper-tailed uses Hi and
                     ' lower-tailed uses Lo. This is the reverse of parts 1 and 3.
@@ -191,21 +191,21 @@ Partial Public NotInheritable Class TwoMeansGSa
                         Case 1 'Upper tailed
                             Select Case TestPart
                                 Case 1
-                                    _rowValues(1) = ValueFormatter.FormatValue(_looks(dNum).InfoPropsAct(wk), _notesText)
+                                    _rowValues(1) = ValueFormatter.FormatValue(_looks(dNum).InfoPropsAct(wk), _infoFractionFormat)
                                     _rowValues(2) = ValueFormatter.FormatValue(_looks(dNum).BFE.LoSpentInc(wk), _spentFormat)
                                     _rowValues(3) = ValueFormatter.FormatValue(_looks(dNum).BFE.LoSpentCum(wk), _spentFormat)
-                                    _rowValues(4) = ValueFormatter.FormatValue(_looks(dNum).BFE.NominalLevel(wk), _colorName)
-                                    _rowValues(5) = ValueFormatter.FormatValue(_looks(dNum).BFE.LoSpentPctInc(wk), _lineStyle)
-                                    _rowValues(6) = ValueFormatter.FormatValue(_looks(dNum).BFE.LoSpentPctCum(wk), _lineStyle)
+                                    _rowValues(4) = ValueFormatter.FormatValue(_looks(dNum).BFE.NominalLevel(wk), _nominalLevelFormat)
+                                    _rowValues(5) = ValueFormatter.FormatValue(_looks(dNum).BFE.LoSpentPctInc(wk), _spentPercentFormat)
+                                    _rowValues(6) = ValueFormatter.FormatValue(_looks(dNum).BFE.LoSpentPctCum(wk), _spentPercentFormat)
                                 Case 2
-                                    _rowValues(1) = ValueFormatter.FormatValue(_looks(dNum).InfoPropsAct(wk), _notesText)
+                                    _rowValues(1) = ValueFormatter.FormatValue(_looks(dNum).InfoPropsAct(wk), _infoFractionFormat)
                                     _rowValues(2) = ValueFormatter.FormatValue(_looks(dNum).BFH.HiSpentInc(wk), _spentFormat)
                                     _rowValues(3) = ValueFormatter.FormatValue(_looks(dNum).BFH.HiSpentCum(wk), _spentFormat)
-                                    _rowValues(4) = ValueFormatter.FormatValue(_looks(dNum).BFH.NominalLevel(wk), _colorName)
-                                    _rowValues(5) = ValueFormatter.FormatValue(_looks(dNum).BFH.HiSpentPctInc(wk), _lineStyle)
-                                    _rowValues(6) = ValueFormatter.FormatValue(_looks(dNum).BFH.HiSpentPctCum(wk), _lineStyle)
+                                    _rowValues(4) = ValueFormatter.FormatValue(_looks(dNum).BFH.NominalLevel(wk), _nominalLevelFormat)
+                                    _rowValues(5) = ValueFormatter.FormatValue(_looks(dNum).BFH.HiSpentPctInc(wk), _spentPercentFormat)
+                                    _rowValues(6) = ValueFormatter.FormatValue(_looks(dNum).BFH.HiSpentPctCum(wk), _spentPercentFormat)
                                 Case 3
-                                    _rowValues(1) = ValueFormatter.FormatValue(_looks(dNum).InfoPropsAct(wk), _notesText)
+                                    _rowValues(1) = ValueFormatter.FormatValue(_looks(dNum).InfoPropsAct(wk), _infoFractionFormat)
                                     _rowValues(2) = ValueFormatter.FormatValue(_looks(dNum).BFE.TotSpentInc(wk), _spentFormat)
                                     _rowValues(3) = ValueFormatter.FormatValue(_looks(dNum).BFE.TotSpentCum(wk), _spentFormat)
                                     ' For the total-spending part the nominal level column shows a
@@ -219,27 +219,27 @@ Partial Public NotInheritable Class TwoMeansGSa
                                         Case Else
                                             _rowValues(4) = ""
                                     End Select
-                                    _rowValues(5) = ValueFormatter.FormatValue(_looks(dNum).BFE.TotSpentPctInc(wk), _lineStyle)
-                                    _rowValues(6) = ValueFormatter.FormatValue(_looks(dNum).BFE.TotSpentPctCum(wk), _lineStyle)
+                                    _rowValues(5) = ValueFormatter.FormatValue(_looks(dNum).BFE.TotSpentPctInc(wk), _spentPercentFormat)
+                                    _rowValues(6) = ValueFormatter.FormatValue(_looks(dNum).BFE.TotSpentPctCum(wk), _spentPercentFormat)
                             End Select
                         Case 0 'Lower tailed
                             Select Case TestPart
                                 Case 1
-                                    _rowValues(1) = ValueFormatter.FormatValue(_looks(dNum).InfoPropsAct(wk), _notesText)
+                                    _rowValues(1) = ValueFormatter.FormatValue(_looks(dNum).InfoPropsAct(wk), _infoFractionFormat)
                                     _rowValues(2) = ValueFormatter.FormatValue(_looks(dNum).BFE.HiSpentInc(wk), _spentFormat)
                                     _rowValues(3) = ValueFormatter.FormatValue(_looks(dNum).BFE.HiSpentCum(wk), _spentFormat)
-                                    _rowValues(4) = ValueFormatter.FormatValue(_looks(dNum).BFE.NominalLevel(wk), _colorName)
-                                    _rowValues(5) = ValueFormatter.FormatValue(_looks(dNum).BFE.HiSpentPctInc(wk), _lineStyle)
-                                    _rowValues(6) = ValueFormatter.FormatValue(_looks(dNum).BFE.HiSpentPctCum(wk), _lineStyle)
+                                    _rowValues(4) = ValueFormatter.FormatValue(_looks(dNum).BFE.NominalLevel(wk), _nominalLevelFormat)
+                                    _rowValues(5) = ValueFormatter.FormatValue(_looks(dNum).BFE.HiSpentPctInc(wk), _spentPercentFormat)
+                                    _rowValues(6) = ValueFormatter.FormatValue(_looks(dNum).BFE.HiSpentPctCum(wk), _spentPercentFormat)
                                 Case 2
-                                    _rowValues(1) = ValueFormatter.FormatValue(_looks(dNum).InfoPropsAct(wk), _notesText)
+                                    _rowValues(1) = ValueFormatter.FormatValue(_looks(dNum).InfoPropsAct(wk), _infoFractionFormat)
                                     _rowValues(2) = ValueFormatter.FormatValue(_looks(dNum).BFH.LoSpentInc(wk), _spentFormat)
                                     _rowValues(3) = ValueFormatter.FormatValue(_looks(dNum).BFH.LoSpentCum(wk), _spentFormat)
-                                    _rowValues(4) = ValueFormatter.FormatValue(_looks(dNum).BFH.NominalLevel(wk), _colorName)
-                                    _rowValues(5) = ValueFormatter.FormatValue(_looks(dNum).BFH.LoSpentPctInc(wk), _lineStyle)
-                                    _rowValues(6) = ValueFormatter.FormatValue(_looks(dNum).BFH.LoSpentPctCum(wk), _lineStyle)
+                                    _rowValues(4) = ValueFormatter.FormatValue(_looks(dNum).BFH.NominalLevel(wk), _nominalLevelFormat)
+                                    _rowValues(5) = ValueFormatter.FormatValue(_looks(dNum).BFH.LoSpentPctInc(wk), _spentPercentFormat)
+                                    _rowValues(6) = ValueFormatter.FormatValue(_looks(dNum).BFH.LoSpentPctCum(wk), _spentPercentFormat)
                                 Case 3
-                                    _rowValues(1) = ValueFormatter.FormatValue(_looks(dNum).InfoPropsAct(wk), _notesText)
+                                    _rowValues(1) = ValueFormatter.FormatValue(_looks(dNum).InfoPropsAct(wk), _infoFractionFormat)
                                     _rowValues(2) = ValueFormatter.FormatValue(_looks(dNum).BFE.TotSpentInc(wk), _spentFormat)
                                     _rowValues(3) = ValueFormatter.FormatValue(_looks(dNum).BFE.TotSpentCum(wk), _spentFormat)
                                     Select Case wk
@@ -250,8 +250,8 @@ Partial Public NotInheritable Class TwoMeansGSa
                                         Case Else
                                             _rowValues(4) = ""
                                     End Select
-                                    _rowValues(5) = ValueFormatter.FormatValue(_looks(dNum).BFE.TotSpentPctInc(wk), _lineStyle)
-                                    _rowValues(6) = ValueFormatter.FormatValue(_looks(dNum).BFE.TotSpentPctCum(wk), _lineStyle)
+                                    _rowValues(5) = ValueFormatter.FormatValue(_looks(dNum).BFE.TotSpentPctInc(wk), _spentPercentFormat)
+                                    _rowValues(6) = ValueFormatter.FormatValue(_looks(dNum).BFE.TotSpentPctCum(wk), _spentPercentFormat)
                             End Select
                     End Select
             End Select

@@ -18,8 +18,8 @@ Partial Public NotInheritable Class TwoMeansGSa
     ''' Arrays declared with no bounds stay Nothing until they are assigned or ReDim'd, so UBound or
     ''' indexing on them throws until then.
     ''' </summary>
-    Dim _timeValues() As Double
-    Dim _sampleSizes() As Double
+    Dim _cumulativeComplete() As Double
+    Dim _completeIncrements() As Double
     Dim _subjects() As Reporting.Results.GSSubjectType
     Dim _design As Reporting.Results.GroupSequentialType
     Dim _alphaCount As Integer
@@ -30,8 +30,8 @@ Partial Public NotInheritable Class TwoMeansGSa
     Dim UpperBounds() As Double
     Dim _breakParms As Reporting.ReportTypes.BreakParmType
     Dim _factorList() As Reporting.Factors.FactorType
-    Dim _rowCount As Integer
-    Dim _columnCount As Integer
+    Dim _rowGroup As Integer
+    Dim _groupOneCode As Integer
     Dim _groupTwoCode As Integer
     Dim _hazardRatio As Double
     ''' <summary>
@@ -44,20 +44,20 @@ Partial Public NotInheritable Class TwoMeansGSa
     Dim _resultCode As Integer
     Dim _footerText As String
     Dim MeanFormat As String
-    Dim _labelFormat As String
+    Dim _probFormat As String
     Dim StdDevFormat As String
-    Dim _fileName As String
+    Dim _zFormat As String
     Dim _countFormat As String
     Dim _valueFormat As String
 
     'Instance Variables - OUTPUT Group
-    Dim _notesText As String
+    Dim _infoFractionFormat As String
     Dim _spentFormat As String
 
     'Instance Variables - REPORT Group
-    Dim _colorName As String
-    Dim _fontName As String
-    Dim _lineStyle As String
+    Dim _nominalLevelFormat As String
+    Dim _boundFormat As String
+    Dim _spentPercentFormat As String
     Dim _firstLabel As String
     Dim _caption As String
     Dim _subtitle As String
@@ -141,7 +141,7 @@ Partial Public NotInheritable Class TwoMeansGSa
     Dim _zoomLevel As Integer
     Dim _scatterPlots() As Reporting.ScatterPlots.ScatterPlotType
     Dim _headerText As String
-    Dim _logPath As String
+    Dim _clTypeLabel As String
     Dim _userData As Object
     Dim _ratioValue As Double
     Dim _anchorIndex As Integer
@@ -174,8 +174,8 @@ Partial Public NotInheritable Class TwoMeansGSa
     Dim _dragState As Object
     Dim _hoverState As Object
     Dim _labelOne As String
-    Dim _authorName As String
-    Dim _companyName As String
+    Dim _groupOneName As String
+    Dim _groupTwoName As String
     Dim _licenseKey As String
     Dim _extraOne As Object
     Dim _extraTwo As Object

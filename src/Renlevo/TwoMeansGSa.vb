@@ -9,7 +9,7 @@ Partial Public NotInheritable Class TwoMeansGSa
 	
 	Dim _betaLevel As Double
 	Dim _breakParms As ReportTypes.BreakParmType
-	Dim _labelFormat As String
+	Dim _probFormat As String
 	Dim _report As ReportTypes.HeType
 	Dim _looks As Boundaries.LookType()
     Dim _rowValues() As Object
@@ -60,7 +60,7 @@ Partial Public NotInheritable Class TwoMeansGSa
                 Call ReportPrinter.ApplyFormatting(_report, 1, 1)
                 Call ReportPrinter.WriteSectionTitle(StringTable.GetString(1320766), 0, _report)
                 Call ReportPrinter.ApplyFormatting(_report, 0, 0)
-                Call ReportPrinter.WriteCells(StringTable.GetString(1320825) & ValueFormatter.FormatValue(_betaLevel, _labelFormat), 0, _report)
+                Call ReportPrinter.WriteCells(StringTable.GetString(1320825) & ValueFormatter.FormatValue(_betaLevel, _probFormat), 0, _report)
                 Call ReportPrinter.ApplyFormatting(_report, 1, 1)
                 Call ReportPrinter.WriteBlankLine(_report)
                 'Column subheadings
@@ -89,29 +89,29 @@ Partial Public NotInheritable Class TwoMeansGSa
             With _looks(stage)
                 ' A group's normality results are shown only when it has at least 3 observations.
                 If .M1.N >= 3.0# Then
-                    _rowValues(2) = ValueFormatter.FormatValue(.Nt1.Sb1Prob, _labelFormat)
+                    _rowValues(2) = ValueFormatter.FormatValue(.Nt1.Sb1Prob, _probFormat)
                     ' Only probabilities in [0, _betaLevel) turn red, so negative values are never
                     ' highlighted.
                     If .Nt1.Sb1Prob < _betaLevel And .Nt1.Sb1Prob >= 0.0# Then RowColors(2) = Drawing.Color.Red
-                    _rowValues(3) = ValueFormatter.FormatValue(.Nt1.B2prob, _labelFormat)
+                    _rowValues(3) = ValueFormatter.FormatValue(.Nt1.B2prob, _probFormat)
                     If .Nt1.B2prob < _betaLevel And .Nt1.B2prob >= 0.0# Then RowColors(3) = Drawing.Color.Red
-                    _rowValues(4) = ValueFormatter.FormatValue(.Nt1.OmniProb, _labelFormat)
+                    _rowValues(4) = ValueFormatter.FormatValue(.Nt1.OmniProb, _probFormat)
                     If .Nt1.OmniProb < _betaLevel And .Nt1.OmniProb >= 0.0# Then RowColors(4) = Drawing.Color.Red
                 End If
                 If .M2.N >= 3.0# Then
-                    _rowValues(5) = ValueFormatter.FormatValue(.Nt2.Sb1Prob, _labelFormat)
+                    _rowValues(5) = ValueFormatter.FormatValue(.Nt2.Sb1Prob, _probFormat)
                     If .Nt2.Sb1Prob < _betaLevel And .Nt2.Sb1Prob >= 0.0# Then RowColors(5) = Drawing.Color.Red
-                    _rowValues(6) = ValueFormatter.FormatValue(.Nt2.B2prob, _labelFormat)
+                    _rowValues(6) = ValueFormatter.FormatValue(.Nt2.B2prob, _probFormat)
                     If .Nt2.B2prob < _betaLevel And .Nt2.B2prob >= 0.0# Then RowColors(6) = Drawing.Color.Red
-                    _rowValues(7) = ValueFormatter.FormatValue(.Nt2.OmniProb, _labelFormat)
+                    _rowValues(7) = ValueFormatter.FormatValue(.Nt2.OmniProb, _probFormat)
                     If .Nt2.OmniProb < _betaLevel And .Nt2.OmniProb >= 0.0# Then RowColors(7) = Drawing.Color.Red
                 End If
                 ' The variance tests compare both groups, so they need at least 3 observations in
                 ' each.
                 If .M1.N >= 3.0# And .M2.N >= 3.0# Then
-                    _rowValues(8) = ValueFormatter.FormatValue(.TT.FProb, _labelFormat)
+                    _rowValues(8) = ValueFormatter.FormatValue(.TT.FProb, _probFormat)
                     If .TT.FProb < _betaLevel And .TT.FProb >= 0.0# Then RowColors(8) = Drawing.Color.Red
-                    _rowValues(9) = ValueFormatter.FormatValue(.LT.FProb, _labelFormat)
+                    _rowValues(9) = ValueFormatter.FormatValue(.LT.FProb, _probFormat)
                     If .LT.FProb < _betaLevel And .LT.FProb >= 0.0# Then RowColors(9) = Drawing.Color.Red
                 End If
             End With
