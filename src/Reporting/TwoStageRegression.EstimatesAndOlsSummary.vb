@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class TwoStageRegression
 
                _report.FirstSectionTitle = 1
 
-               Dim NumVars As Integer = _firstColumn + _model.Intercept + _model.NumXexVars + _model.NumVenVars
+               Dim NumVars As Integer = _responseCount + _model.Intercept + _model.NumXexVars + _model.NumVenVars
 			  For rp = 1 To _model.NumRowsAfterFilter
 					' Yields to the UI every 1000 rows so long listings don't freeze the form.
 					If rp Mod 1000 = 0 Then

@@ -223,7 +223,7 @@ Namespace Reporting
             _sectionCount = 0 'Number OF PREDICTED VALUES
             ' The number of values read per row. It covers the first column, the intercept flag
             ' and all exogenous and endogenous variables.
-            columnLimit = _firstColumn + _model.Intercept + _
+            columnLimit = _responseCount + _model.Intercept + _
                              _model.NumXexVars + _model.NumVenVars
 
             For rowNo = 1 To _model.NumRowsNoMissing
@@ -267,8 +267,8 @@ Namespace Reporting
                 ' (slot 2) passed on for the row.
                 If (_groupCount = -1) Then
                     '...COMPUTE LOW UP
-                    CellWriter.WriteStorageValue(predicted, 1, _missingCode, row, _rowKeys, _crossTab)
-                    CellWriter.WriteStorageValue(_yValues(rowNo), 2, _missingCode, row, _rowKeys, _crossTab)
+                    CellWriter.WriteStorageValue(predicted, 1, _responseIndex, row, _rowKeys, _crossTab)
+                    CellWriter.WriteStorageValue(_yValues(rowNo), 2, _responseIndex, row, _rowKeys, _crossTab)
                 End If
             Next
 

@@ -9,7 +9,7 @@ Partial Friend NotInheritable Class TwoStageRegression
     Private Sub PlotScatter(ByVal term As Integer, ByVal kind As Integer, ByVal style As Integer, ByVal edit As Integer, ByVal label As Integer)
         Dim plot As ScatterPlots.SpInParmsType
         Dim points() As ScatterPlots.PlotArrayType
-        Dim columnLimit As Integer = _firstColumn + _model.Intercept + _model.NumXexVars + _model.NumVenVars
+        Dim columnLimit As Integer = _responseCount + _model.Intercept + _model.NumXexVars + _model.NumVenVars
         Dim missingFlag As Integer
         plot.Formtype = FENBEFEN.Enums._FormType.ScatPlotFrm1
         plot.VariableLabels = CInt(_plotSpecs(label).ParagraphValues(0))

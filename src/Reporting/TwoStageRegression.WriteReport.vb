@@ -33,7 +33,7 @@ Partial Friend NotInheritable Class TwoStageRegression
 
       _sheetCount = CInt(_plotSpecs(210).ParagraphValues(0))
 
-      Call CellWriter.ReadVariables(_plotSpecs(1).ParagraphValues(0), 0, 0, _firstColumn, _model.YVars)
+      Call CellWriter.ReadVariables(_plotSpecs(1).ParagraphValues(0), 0, 0, _responseCount, _model.YVars)
       Call CellWriter.ReadVariables(_plotSpecs(2).ParagraphValues(0), 0, 0, _model.NumXexVars, _model.XexVars)
       Call CellWriter.ReadVariables(_plotSpecs(3).ParagraphValues(0), 0, 0, _model.NumVenVars, _model.VenVars)
       Call CellWriter.ReadVariables(_plotSpecs(4).ParagraphValues(0), 0, 0, _model.NumXivVars, _model.XivVars)
@@ -46,13 +46,13 @@ Partial Friend NotInheritable Class TwoStageRegression
             _model.Intercept = 0
       End Select
 
-      If _firstColumn = 0 Then
+      If _responseCount = 0 Then
          _errorMessage = StringTable.GetString(1333443)
          GoTo ErrorExit
       End If
 
       ' Only one response column is allowed. The loop below therefore always runs exactly once.
-      If _firstColumn > 1 Then
+      If _responseCount > 1 Then
          _errorMessage = StringTable.GetString(1333542)
          GoTo ErrorExit
       End If
@@ -108,7 +108,7 @@ Partial Friend NotInheritable Class TwoStageRegression
       ' Vars is laid out as response, intercept, exogenous, endogenous, then instruments. For
       ' example, 1 response + intercept + 2 exogenous + 1 endogenous + 2 instruments gives NumVars
       ' = 7.
-      _model.NumVars = _firstColumn + _model.Intercept + _model.NumXexVars + _model.NumVenVars + _model.NumXivVars
+      _model.NumVars = _responseCount + _model.Intercept + _model.NumXexVars + _model.NumVenVars + _model.NumXivVars
       ' Preserve keeps the exogenous variables already read into XexVars.
       ReDim Preserve _model.XexVars(_model.NumVars)
       ReDim _model.Vars(_model.NumVars)
@@ -188,19 +188,19 @@ Partial Friend NotInheritable Class TwoStageRegression
       Next i
 
       ' These fields hold the on/off switches for the plots and report sections used further down.
-      _marginLeft = CInt(_plotSpecs(213).ParagraphValues(0))
-      _marginTop = CInt(_plotSpecs(212).ParagraphValues(0))
-      _pageHeight = CInt(_plotSpecs(225).ParagraphValues(0))
-      _valueWidth = CInt(_plotSpecs(226).ParagraphValues(0))
+      _showSummaryReport = CInt(_plotSpecs(213).ParagraphValues(0))
+      _showOlsCoefficients = CInt(_plotSpecs(212).ParagraphValues(0))
+      _showHausmanTest = CInt(_plotSpecs(225).ParagraphValues(0))
+      _showFirstStage = CInt(_plotSpecs(226).ParagraphValues(0))
       _labelWidth = CInt(_plotSpecs(214).ParagraphValues(0))
-      _maxLines = CInt(_plotSpecs(215).ParagraphValues(0))
+      _showStructuralEquation = CInt(_plotSpecs(215).ParagraphValues(0))
       _showDetails = CInt(_plotSpecs(223).ParagraphValues(0))
-      _pageNumber = CInt(_plotSpecs(216).ParagraphValues(0))
-      _indentLevel = CInt(_plotSpecs(222).ParagraphValues(0))
-      _pageWidth = CInt(_plotSpecs(232).ParagraphValues(0))
-      _decimalPlaces = CInt(_plotSpecs(231).ParagraphValues(0))
-      _fontSize = CInt(_plotSpecs(233).ParagraphValues(0))
-      _tabStop = CInt(_plotSpecs(234).ParagraphValues(0))
+      _showOlsSummary = CInt(_plotSpecs(216).ParagraphValues(0))
+      _showEstimates = CInt(_plotSpecs(222).ParagraphValues(0))
+      _showResidualHistogram = CInt(_plotSpecs(232).ParagraphValues(0))
+      _showResidualProbabilityPlot = CInt(_plotSpecs(231).ParagraphValues(0))
+      _showResidualVsResponsePlot = CInt(_plotSpecs(233).ParagraphValues(0))
+      _showResidualVsXPlots = CInt(_plotSpecs(234).ParagraphValues(0))
 
 
       _nonMissingCount = 14
@@ -213,10 +213,10 @@ Partial Friend NotInheritable Class TwoStageRegression
       _groupCount = 0
       ' _groupCount becomes -1 if any parsed option row at or beyond the response count has a
       ' nonzero entry.
-      If _firstColumn > 0 Then
+      If _responseCount > 0 Then
          For j = 1 To _nonMissingCount
-            If _rowKeys(j) >= _firstColumn Then
-               _rowStart = _crossTab(j, _firstColumn)
+            If _rowKeys(j) >= _responseCount Then
+               _rowStart = _crossTab(j, _responseCount)
                If _rowStart > 0 Then
                   _groupCount = -1
                   Exit For
@@ -239,7 +239,7 @@ Partial Friend NotInheritable Class TwoStageRegression
       Call ReportPrinter.ResetDocument(_report)
       Call InitRulers()
 
-      For _missingCode = 1 To _firstColumn
+      For _responseIndex = 1 To _responseCount
          With _parentPanel
             Call NoteWriter.AppendText(.RichTextBox_Notes, _labelTable(143))
          End With
@@ -261,11 +261,11 @@ Partial Friend NotInheritable Class TwoStageRegression
                Call NoteWriter.AppendText(.RichTextBox_Notes, _labelTable(140))
             End With
 
-            If _fontSize <> 0 Then
+            If _showResidualVsResponsePlot <> 0 Then
                Call PlotScatter(0, 4, 124, 125, 210)
             End If
 
-            If _tabStop <> 0 Then
+            If _showResidualVsXPlots <> 0 Then
                ' Both branches give NumXexVars + NumVenVars - 1 plots. For example, 2 exogenous +
                ' 1 endogenous gives 2 plots, with or without an intercept.
                If _model.Intercept = 1 Then
@@ -279,7 +279,7 @@ Partial Friend NotInheritable Class TwoStageRegression
                Next RowName
             End If
 
-            If _pageWidth <> 0 Then
+            If _showResidualHistogram <> 0 Then
                histTitle = StringTable.GetString(897462) & _model.Collab(1)
                histLabel = StringTable.GetString(567891) & _model.Collab(1)
                Call ArraySorter.Sort(_model.NumRowsNoMissing, _yValues)
@@ -287,7 +287,7 @@ Partial Friend NotInheritable Class TwoStageRegression
                Call ProgressReporter.DoEvents()
             End If
 
-            If _decimalPlaces <> 0 Then
+            If _showResidualProbabilityPlot <> 0 Then
                probLabel = StringTable.GetString(567891) & _model.Collab(1)
                Call ArraySorter.Sort(_model.NumRowsNoMissing, _yValues)
                Call PlotRenderer.CreateProbPlot(_plotSpecs(258), _plotSpecs(259), _sheetCount, _sectionIndex, _sectionNames, _model.NumRowsNoMissing, _yValues, probLabel, _parentPanel, 1, 0)
@@ -301,25 +301,25 @@ Partial Friend NotInheritable Class TwoStageRegression
             ' The first section of each response starts without a forced page break.
             ReportSettings.PageLayout.PageBreakFlag = 0
 
-            If _marginLeft <> 0 Then
+            If _showSummaryReport <> 0 Then
                Call BuildSummaryReport()
             End If
-            If _marginTop <> 0 Then
+            If _showOlsCoefficients <> 0 Then
                Call WriteOlsCoefficients()
             End If
-            If _maxLines <> 0 Then
+            If _showStructuralEquation <> 0 Then
                Call WriteStructuralEquation()
             End If
-            If _pageHeight <> 0 Then
+            If _showHausmanTest <> 0 Then
                Call WriteHausmanTest()
             End If
-            If _valueWidth <> 0 Then
+            If _showFirstStage <> 0 Then
                Call WriteFirstStage()
             End If
-            If _pageNumber <> 0 Then
+            If _showOlsSummary <> 0 Then
                Call WriteOlsSummary()
             End If
-            If _indentLevel <> 0 Then
+            If _showEstimates <> 0 Then
                Call WriteEstimates()
             End If
          End If
@@ -330,13 +330,13 @@ Partial Friend NotInheritable Class TwoStageRegression
          End If
 
          ' A page break separates consecutive responses, but none follows the last one.
-         If _missingCode < _firstColumn Then
+         If _responseIndex < _responseCount Then
             ReportSettings.PageLayout.PageBreakFlag = -1
             Call ReportPrinter.InsertPageBreakIfNeeded(_report)
             ReportSettings.PageLayout.CurrentPage = 0
          End If
          Call ProgressReporter.DoEvents()
-      Next _missingCode
+      Next _responseIndex
 
       Call ReportPrinter.ReserveSectionSlots(_groupCount, _rulerPosition, _sectionLists, _labelTable)
       Call _parentPanel.WriteProcSettingsReport(1, _report)

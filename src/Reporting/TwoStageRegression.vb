@@ -25,7 +25,7 @@ Partial Friend NotInheritable Class TwoStageRegression
 	''' </summary>
 	Dim _rowKeys() As Integer
 	Dim _nonMissingCount As Integer
-	Dim _firstColumn As Integer
+	Dim _responseCount As Integer
 
 	Dim _plotSpecs() As ReportTypes.CellRecord
 	Dim _tableRow As Integer
@@ -44,20 +44,20 @@ Partial Friend NotInheritable Class TwoStageRegression
 	''' Two section lists, indices 0 and 1.
 	''' </summary>
 	Dim _sectionLists(1) As ReportTypes.SectionListType
-	Dim _pageNumber As Integer
+	Dim _showOlsSummary As Integer
 	Dim _columnWidth As Integer
 	Dim _labelWidth As Integer
-	Dim _valueWidth As Integer
-	Dim _pageWidth As Integer
-	Dim _pageHeight As Integer
+	Dim _showFirstStage As Integer
+	Dim _showResidualHistogram As Integer
+	Dim _showHausmanTest As Integer
 
-	Dim _marginTop As Integer
-	Dim _marginLeft As Integer
-	Dim _decimalPlaces As Integer
-	Dim _maxLines As Integer
-	Dim _indentLevel As Integer
-	Dim _tabStop As Integer
-	Dim _fontSize As Integer
+	Dim _showOlsCoefficients As Integer
+	Dim _showSummaryReport As Integer
+	Dim _showResidualProbabilityPlot As Integer
+	Dim _showStructuralEquation As Integer
+	Dim _showEstimates As Integer
+	Dim _showResidualVsXPlots As Integer
+	Dim _showResidualVsResponsePlot As Integer
 	Dim _lineHeight As Integer
 	''' <summary>
 	''' Nothing until a ReDim sets both dimensions.
@@ -76,7 +76,7 @@ Partial Friend NotInheritable Class TwoStageRegression
 	Dim _groupNames() As String  '6Sep2008
 	Dim _sectionNames() As String  '6Sep2008
 	Dim _rowData() As Object  '6Sep2008
-	Dim _missingCode As Integer '6Sep2008
+	Dim _responseIndex As Integer '6Sep2008
 
 	Dim _rawValues() As Object
 
