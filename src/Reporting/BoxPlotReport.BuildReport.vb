@@ -61,38 +61,38 @@ Partial Friend NotInheritable Class BoxPlotReport
         _ceiling = MathHelper.ReadDouble(_cells(149).ParagraphValues(0))
         _startColumn = CInt(_cells(127).ParagraphValues(0))
         _endCount = CInt(_cells(127).ParagraphValues(0))
-        _phase = 0
+        _testType = 0
 
         Select Case _cells(2).ParagraphValues(0)
             ' A selector of 0 makes the limit negative and 1 makes it positive; any other value
             ' leaves both fields unchanged.
-            Case 0 : _phase = 2 : _lowerLimit = -Math.Abs(MathHelper.ReadDouble(_cells(69).ParagraphValues(0)))
-            Case 1 : _phase = 1 : _lowerLimit = Math.Abs(MathHelper.ReadDouble(_cells(69).ParagraphValues(0)))
+            Case 0 : _testType = 2 : _lowerLimit = -Math.Abs(MathHelper.ReadDouble(_cells(69).ParagraphValues(0)))
+            Case 1 : _testType = 1 : _lowerLimit = Math.Abs(MathHelper.ReadDouble(_cells(69).ParagraphValues(0)))
         End Select
 
         _endColumn = CInt(_cells(129).ParagraphValues(0))
         _scaleB = CInt(_cells(130).ParagraphValues(0))
         _sectionCount = CInt(_cells(131).ParagraphValues(0))
-        _marginLeft = CInt(_cells(76).ParagraphValues(0))
+        _showHistograms = CInt(_cells(76).ParagraphValues(0))
         _factorValue = CInt(_cells(72).ParagraphValues(0))
         _legendPosition = CInt(_cells(73).ParagraphValues(0))
-        _maximumValue = CInt(_cells(77).ParagraphValues(0))
-        _pageSize = CInt(_cells(78).ParagraphValues(0))
-        _marginTop = CInt(_cells(75).ParagraphValues(0))
+        _showProbabilityPlots = CInt(_cells(77).ParagraphValues(0))
+        _showBoxPlot = CInt(_cells(78).ParagraphValues(0))
+        _showMannWhitney = CInt(_cells(75).ParagraphValues(0))
         _limitA = CInt(_cells(30).ParagraphValues(0))
         _limitB = CInt(_cells(31).ParagraphValues(0))
         _limitC = CInt(_cells(32).ParagraphValues(0))
-        _groupIndex = CellWriter.GetCount()
+        _dataRowCount = CellWriter.GetCount()
 
         ' The count is kept at 1 or more.
-        If _groupIndex < 1 Then _groupIndex = 1
-        _recordCount = 1
+        If _dataRowCount < 1 Then _dataRowCount = 1
+        _firstDataRow = 1
 
-        _lineCount = _groupIndex
+        _lastDataRow = _dataRowCount
         _mode = 0
 
         If _mode = 1 Then _mode = 0 Else _mode = 2
-        _measureOne = MathHelper.ReadDouble(_cells(70).ParagraphValues(0))
+        _testAlpha = MathHelper.ReadDouble(_cells(70).ParagraphValues(0))
         ' A percent of 95 gives 1 - 95/100 = 0.05.
         _complement = 1 - _percent / 100
         _percentText = _percent.ToString()

@@ -16,12 +16,12 @@ Partial Friend NotInheritable Class BoxPlotReport
         _dataFilePath = _authorName
         _reportTitle = _companyName
 
-        ' Each array has slots 0 to _groupIndex. N is raised before it is used as an index, so
+        ' Each array has slots 0 to _dataRowCount. N is raised before it is used as an index, so
         ' slot 0 stays unused and the k-th stored value sits at index k.
-        ReDim _weightValues(_groupIndex)
-        ReDim _upperBounds(_groupIndex)
-        ReDim _factorNames(_groupIndex)
-        ReDim _levelNames(_groupIndex)
+        ReDim _weightValues(_dataRowCount)
+        ReDim _upperBounds(_dataRowCount)
+        ReDim _factorNames(_dataRowCount)
+        ReDim _levelNames(_dataRowCount)
 
         ' Clearing both samples and the result first stops counts and totals from an earlier run
         ' carrying into this one.
@@ -29,18 +29,18 @@ Partial Friend NotInheritable Class BoxPlotReport
         HypothesisTests.ResetMeanStats(_secondMeanOption)
         HypothesisTests.ResetTwoMeansResult(_ttest)
 
-        ' The range is inclusive at both ends. _fieldCount is the row number itself.
-        For _fieldCount = _recordCount To _lineCount
+        ' The range is inclusive at both ends. _dataRow is the row number itself.
+        For _dataRow = _firstDataRow To _lastDataRow
             ' Every 1000 rows, pending window messages are processed and a progress note is
             ' written so the form keeps responding.
-            If (_fieldCount Mod 1000) = 0 Then
+            If (_dataRow Mod 1000) = 0 Then
                 ProgressReporter.DoEvents()
                 NoteWriter.AppendText(_inputPanel.RichTextBox_Notes,
                     StringTable.GetString(570922) &
-                    CStr(_fieldCount))
+                    CStr(_dataRow))
             End If
-            If FilterEngine.IsRowAllowed(_fieldCount) Then
-                _primaryValueType.Row = _fieldCount
+            If FilterEngine.IsRowAllowed(_dataRow) Then
+                _primaryValueType.Row = _dataRow
 
                 ' Row is set before each read so the value comes from the current row.
                 _dataCache = CellWriter.GetValue(_primaryValueType)
@@ -51,16 +51,16 @@ Partial Friend NotInheritable Class BoxPlotReport
                     _meanOption.N = _meanOption.N + 1
                     _weightValues(CInt(_meanOption.N)) = CDbl(_dataCache)
                     ' The row number is kept as the label, in the slot parallel to its value.
-                    _factorNames(CInt(_meanOption.N)) = CStr(_fieldCount)
+                    _factorNames(CInt(_meanOption.N)) = CStr(_dataRow)
                     ' Mean holds the running total here, not an average.
                     _meanOption.Mean = CDbl(_meanOption.Mean + _dataCache)
                 End If
-                _tertiaryValueType.Row = _fieldCount
+                _tertiaryValueType.Row = _dataRow
                 _dataCache = CellWriter.GetValue(_tertiaryValueType)
                 If Not _tertiaryValueType.IsMissing Then
                     _secondMeanOption.N = _secondMeanOption.N + 1
                     _upperBounds(CInt(_secondMeanOption.N)) = CDbl(_dataCache)
-                    _levelNames(CInt(_secondMeanOption.N)) = CStr(_fieldCount)
+                    _levelNames(CInt(_secondMeanOption.N)) = CStr(_dataRow)
                     _secondMeanOption.Mean = CDbl(_secondMeanOption.Mean + _dataCache)
                 End If
             End If
@@ -82,10 +82,10 @@ Partial Friend NotInheritable Class BoxPlotReport
         ' The label is formatted from the same factor and _factorValue as _projectName below.
         _breakLabel = ColumnWriter.FormatFactor(_auxFactors(_factorIndex), _factorValue, 0)
 
-        ReDim _weightValues(_groupIndex)
-        ReDim _upperBounds(_groupIndex)
-        ReDim _factorNames(_groupIndex)
-        ReDim _levelNames(_groupIndex)
+        ReDim _weightValues(_dataRowCount)
+        ReDim _upperBounds(_dataRowCount)
+        ReDim _factorNames(_dataRowCount)
+        ReDim _levelNames(_dataRowCount)
 
         HypothesisTests.ResetMeanStats(_meanOption)
         HypothesisTests.ResetMeanStats(_secondMeanOption)
@@ -102,36 +102,36 @@ Partial Friend NotInheritable Class BoxPlotReport
         _reportTitle = _projectName &
             StringTable.GetString(926351) & _companyName
 
-        For _fieldCount = _recordCount To _lineCount
-            If (_fieldCount Mod 1000) = 0 Then
+        For _dataRow = _firstDataRow To _lastDataRow
+            If (_dataRow Mod 1000) = 0 Then
                 ProgressReporter.DoEvents()
                 NoteWriter.AppendText(_inputPanel.RichTextBox_Notes,
                     StringTable.GetString(570922) &
-                    CStr(_fieldCount))
+                    CStr(_dataRow))
             End If
-            If FilterEngine.IsRowAllowed(_fieldCount) Then
+            If FilterEngine.IsRowAllowed(_dataRow) Then
                 ' The row's break level decides which sample it feeds. Rows at any other level are
                 ' skipped.
-                _rowCount = ColumnWriter.GetBreakLevel(_fieldCount, _breakParams, _factors, _grid)
+                _rowCount = ColumnWriter.GetBreakLevel(_dataRow, _breakParams, _factors, _grid)
                 If _rowCount = _breakRow Then
-                    _primaryValueType.Row = _fieldCount
+                    _primaryValueType.Row = _dataRow
                     _dataCache = CellWriter.GetValue(_primaryValueType)
                     If Not _primaryValueType.IsMissing Then
                         _meanOption.N = _meanOption.N + 1
                         _weightValues(CInt(_meanOption.N)) = CDbl(_dataCache)
-                        _factorNames(CInt(_meanOption.N)) = CStr(_fieldCount)
+                        _factorNames(CInt(_meanOption.N)) = CStr(_dataRow)
                         _meanOption.Mean = CDbl(_meanOption.Mean + _dataCache)
                     End If
                 End If
                 ' This is a separate If, not an Else, so if _breakRow equals _breakCol a row is
                 ' added to both samples.
                 If _rowCount = _breakCol Then
-                    _primaryValueType.Row = _fieldCount
+                    _primaryValueType.Row = _dataRow
                     _dataCache = CellWriter.GetValue(_primaryValueType)
                     If Not _primaryValueType.IsMissing Then
                         _secondMeanOption.N = _secondMeanOption.N + 1
                         _upperBounds(CInt(_secondMeanOption.N)) = CDbl(_dataCache)
-                        _levelNames(CInt(_secondMeanOption.N)) = CStr(_fieldCount)
+                        _levelNames(CInt(_secondMeanOption.N)) = CStr(_dataRow)
                         _secondMeanOption.Mean = CDbl(_secondMeanOption.Mean + _dataCache)
                     End If
                 End If

@@ -7,7 +7,7 @@ Partial Friend NotInheritable Class BoxPlotReport
         HypothesisTests.WriteTwoSampleReport(_columnHeaders(1), _dataFilePath, _reportTitle, _meanOption, _secondMeanOption,
             _ttest, _equalVarianceOption, _mannWhitneyOption, _normalityTestOne, _normalityTestTwo,
             _lowerQuartile, _medianValue, _upperQuartile, _modeValue,
-            _firstLabel, _outputFilePath, _columnIndex, _labels, _breakIndex, _columnHeaders, _rulers, _sectionList, _document, _phase)
+            _firstLabel, _outputFilePath, _columnIndex, _labels, _breakIndex, _columnHeaders, _rulers, _sectionList, _document, _testType)
     End Sub
 
 End Class

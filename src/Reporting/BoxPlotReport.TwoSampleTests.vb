@@ -57,13 +57,13 @@ Namespace Reporting
             ' All three t-test variants share one hypothesised value and alpha. Mann-Whitney also
             ' uses _lowerLimit as its Diff0.
             _ttest.Equal.HypoValue = _lowerLimit
-            _ttest.Equal.Alpha = _measureOne
+            _ttest.Equal.Alpha = _testAlpha
 
             _ttest.Unequal.HypoValue = _lowerLimit
-            _ttest.Unequal.Alpha = _measureOne
+            _ttest.Unequal.Alpha = _testAlpha
 
             _ttest.Z.HypoValue = _lowerLimit
-            _ttest.Z.Alpha = _measureOne
+            _ttest.Z.Alpha = _testAlpha
 
 
             NonparametricTests.Initialize(_normalityTestOne)
@@ -117,18 +117,18 @@ Namespace Reporting
                     _chiSquareValue = _upperBounds(_rankArray(2))
                 End If
 
-                For _decimalPlaces = 1 To _rankArray(1)
-                    _matrixValues(1, _decimalPlaces) = _weightValues(_decimalPlaces)
-                Next _decimalPlaces
-                For _decimalPlaces = 1 To _rankArray(2)
-                    _matrixValues(2, _decimalPlaces) = _upperBounds(_decimalPlaces)
-                Next _decimalPlaces
+                For _valueIndex = 1 To _rankArray(1)
+                    _matrixValues(1, _valueIndex) = _weightValues(_valueIndex)
+                Next _valueIndex
+                For _valueIndex = 1 To _rankArray(2)
+                    _matrixValues(2, _valueIndex) = _upperBounds(_valueIndex)
+                Next _valueIndex
 
 
-                _equalVarianceOption.Alpha = _measureOne
+                _equalVarianceOption.Alpha = _testAlpha
                 HypothesisTests.TestBrownForsytheVariance(2, _matrixValues, _rankArray, _equalVarianceOption)
-                ' A nonzero _marginTop turns on the Mann-Whitney test.
-                If _marginTop <> 0 Then
+                ' A nonzero _showMannWhitney turns on the Mann-Whitney test.
+                If _showMannWhitney <> 0 Then
                     _mannWhitneyOption.Diff0 = _lowerLimit
                     HypothesisTests.RunMannWhitneyTest(1, 2, _matrixValues, _rankArray, _mannWhitneyOption)
                 End If
@@ -149,7 +149,7 @@ Namespace Reporting
                 ' The t-test runs before Release, which takes the same moment arrays. The Z test
                 ' takes the sigmas of cells 140 and 141 (0 none), as the two-sample t test's.
                 _sumOfSquares = MathHelper.ReadDouble(_cells(140).ParagraphValues(0)) : _standardDeviation = MathHelper.ReadDouble(_cells(141).ParagraphValues(0))
-                HypothesisTests.ComputeTTest2TwoMeans(_meanOption, _secondMeanOption, _ttest, _phase, _complement, _sumOfSquares, _standardDeviation)
+                HypothesisTests.ComputeTTest2TwoMeans(_meanOption, _secondMeanOption, _ttest, _testType, _complement, _sumOfSquares, _standardDeviation)
                 NonparametricTests.Release(_meanOption.N, _observedValues, _firstSample, _normalityTestOne)
                 NonparametricTests.Release(_secondMeanOption.N, _expectedValues, _secondSample, _normalityTestTwo)
 
@@ -159,16 +159,16 @@ Namespace Reporting
 
                 _columnIndex = 0
 
-                ' A nonzero _marginLeft turns on histograms, a nonzero _maximumValue turns on
-                ' probability plots, and a nonzero _pageSize turns on the box plot.
-                If _marginLeft <> 0 Then
+                ' A nonzero _showHistograms turns on histograms, a nonzero _showProbabilityPlots turns on
+                ' probability plots, and a nonzero _showBoxPlot turns on the box plot.
+                If _showHistograms <> 0 Then
                     PlotRenderer.CreateHistogram("", _cells(24).Values(0), _cells(25).Values(0), _cells(24).Number, _columnIndex, _labels, _rankArray(1), _weightValues, StringTable.GetString(917920) & _dataFilePath, _dataFilePath, _inputPanel)
                     ProgressReporter.DoEvents()
                     PlotRenderer.CreateHistogram("", _cells(24).Values(0), _cells(25).Values(0), _cells(24).Number, _columnIndex, _labels, _rankArray(2), _upperBounds, StringTable.GetString(917920) & _reportTitle, _reportTitle, _inputPanel)
                     ProgressReporter.DoEvents()
                 End If
 
-                If _maximumValue <> 0 Then
+                If _showProbabilityPlots <> 0 Then
 
                     ProgressReporter.DoEvents()
 
@@ -189,7 +189,7 @@ Namespace Reporting
 
 
                 'BoxPlot Graphic
-                If _pageSize <> 0 And _meanOption.N > 0 And _secondMeanOption.N > 0 Then
+                If _showBoxPlot <> 0 And _meanOption.N > 0 And _secondMeanOption.N > 0 Then
 
                     _boxPlotConfig.SPL.GraphicsInitType = 2
                     ' Both groups go into one XYData array. With N 5 and 7 this gives 12 rows, and

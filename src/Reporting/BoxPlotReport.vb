@@ -7,7 +7,7 @@ Partial Friend NotInheritable Class BoxPlotReport
    ''' to be carried through all of them. Numbers start at zero and strings at Nothing until a
    ''' procedure sets them.
    ''' </summary>
-   Private _measureOne As Double
+   Private _testAlpha As Double
    Private _titleText As String
    Private _ceiling As Double
    Private _footnote As String
@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class BoxPlotReport
    Private _complement As Double
    Private _percent As Double
    Private _percentText As String
-   Private _phase As Integer
+   Private _testType As Integer
    Private _mode As Integer
    Private _groupOneName As String
    Private _firstLabel As String
@@ -66,7 +66,7 @@ Partial Friend NotInheritable Class BoxPlotReport
    Private _degreesOfFreedom As Integer
    Private _rowIndex As Integer
    Private _columnIndex As Integer
-   Private _groupIndex As Integer
+   Private _dataRowCount As Integer
    Private _levelCount As Integer
    Private _cells() As ReportTypes.CellRecord
    Private _rawValues() As Object
@@ -75,11 +75,11 @@ Partial Friend NotInheritable Class BoxPlotReport
    Private _zScore As Double
    Private _dataFilePath As String
    Private _reportTitle As String
-   Private _decimalPlaces As Integer
+   Private _valueIndex As Integer
    Private _tStatistic As Double
-   Private _fieldCount As Integer
-   Private _recordCount As Integer
-   Private _lineCount As Integer
+   Private _dataRow As Integer
+   Private _firstDataRow As Integer
+   Private _lastDataRow As Integer
    Private _columnHeaders() As String
    Private _pageCount As Integer
    Private _printWidth As Integer
@@ -91,16 +91,16 @@ Partial Friend NotInheritable Class BoxPlotReport
    Private _breakIndex As Integer
    Private _sectionList() As ReportTypes.SectionListType
    Private _sectionCount As Integer
-   Private _pageSize As Integer
+   Private _showBoxPlot As Integer
    Private _endCount As Integer
    Private _startColumn As Integer
    Private _endColumn As Integer
-   Private _marginLeft As Integer
-   Private _marginTop As Integer
+   Private _showHistograms As Integer
+   Private _showMannWhitney As Integer
    Private _limitA As Integer
    Private _limitB As Integer
    Private _limitC As Integer
-   Private _maximumValue As Integer
+   Private _showProbabilityPlots As Integer
    Private _scaleB As Integer
    Private _sumOfSquares As Double
    Private _standardDeviation As Double
