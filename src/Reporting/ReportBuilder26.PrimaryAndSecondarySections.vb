@@ -24,11 +24,11 @@ Namespace Reporting
                     matrix.SectionTitle2 = StringTable.GetString(1286440) & _reportName
             End Select
 
-            matrix.HeaderStyle = _decimalPlaces
+            matrix.HeaderStyle = _headerStyle
             matrix.ColumnJustify = _reportStyle
             matrix.ColumnWidthMode = _reportAlignment
             matrix.CustomColumnWidthText = _headerText
-            matrix.HeaderFlag = _columnCount
+            matrix.HeaderFlag = _headerFlag
             matrix.DoubleSpaced = True
             matrix.CornerLabel = StringTable.GetString(1286479)
             matrix.ColumnHeading2 = StringTable.GetString(346219)
@@ -149,11 +149,11 @@ Namespace Reporting
             Call matrix.ConfigureEmphasis(True, True)
 
             matrix.SectionTitle2 = StringTable.GetString(1286799) & _reportName
-            matrix.HeaderStyle = _decimalPlaces
+            matrix.HeaderStyle = _headerStyle
             matrix.ColumnJustify = _reportStyle
             matrix.ColumnWidthMode = _reportAlignment
             matrix.CustomColumnWidthText = _headerText
-            matrix.HeaderFlag = _columnCount
+            matrix.HeaderFlag = _headerFlag
             matrix.DoubleSpaced = True
             matrix.CornerLabel = StringTable.GetString(1286479)
             matrix.ColumnHeading2 = StringTable.GetString(346219)

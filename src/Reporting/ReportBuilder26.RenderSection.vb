@@ -89,15 +89,15 @@ Partial Friend NotInheritable Class ReportBuilder26
 
 
             ' This test comes before the upper limit test. A Summary2 group with more than 25
-            ' values gets this note even when it is also over _upperLimit. Both note branches skip
+            ' values gets this note even when it is also over _exactTestLimit. Both note branches skip
             ' the table.
             If (senario = CountingHelpers.ColumnIndex.Summary2) And .Count > 25 Then
 
                 ReportPrinter.WriteBlankLine(_reportDocument) : ReportPrinter.WriteCells(StringTable.GetString(1287685), 0, _reportDocument)
 
-            ElseIf ((senario = CountingHelpers.ColumnIndex.Title) Or (senario = CountingHelpers.ColumnIndex.Summary2)) And .Count > _upperLimit Then
+            ElseIf ((senario = CountingHelpers.ColumnIndex.Title) Or (senario = CountingHelpers.ColumnIndex.Summary2)) And .Count > _exactTestLimit Then
 
-                ReportPrinter.WriteBlankLine(_reportDocument) : ReportPrinter.WriteCells(StringTable.GetString(1287804) & CStr(_upperLimit) & StringTable.GetString(1287915), 0, _reportDocument)
+                ReportPrinter.WriteBlankLine(_reportDocument) : ReportPrinter.WriteCells(StringTable.GetString(1287804) & CStr(_exactTestLimit) & StringTable.GetString(1287915), 0, _reportDocument)
 
             Else
 
@@ -113,19 +113,19 @@ Partial Friend NotInheritable Class ReportBuilder26
 
                         ' Cells 2 and 3 hold the first two category counts. Only Title, Detail and
                         ' Subtotal show them.
-                        ReportPrinter.ApplyTabStops(_rulers(2), _reportDocument) : ReportPrinter.WriteRow(StringTable.GetString(340985), 0, StringTable.GetString(119935), 0, StringTable.GetString(119935), 0, StringTable.GetString(50054), 0, StringTable.GetString(553682), 0, StringTable.GetString(553478), 0, StringTable.GetString(892831), 0, _reportDocument) : ReportPrinter.WriteRow(StringTable.GetString(797597), 0, StringTable.GetString(119935), 0, StringTable.GetString(119935), 0, StringTable.GetString(50054), 0, StringTable.GetString(1288120), 0, StringTable.GetString(892861), 0, StringTable.GetString(796544), 0, _reportDocument) : ReportPrinter.WriteRow(StringTable.GetString(1288131), 0, StringTable.GetString(1288154), 0, StringTable.GetString(1288159), 0, StringTable.GetString(759762), 0, StringTable.GetString(1288164), 0, StringTable.GetString(799963), 0, StringTable.GetString(913744) & _lowerLimit & StringTable.GetString(233983), 0, _reportDocument) : _cellBuffer(2) = ValueFormatter.FormatValue(.CategoryCounts(1), 0) : _cellBuffer(3) = ValueFormatter.FormatValue(.CategoryCounts(2), 0)
+                        ReportPrinter.ApplyTabStops(_rulers(2), _reportDocument) : ReportPrinter.WriteRow(StringTable.GetString(340985), 0, StringTable.GetString(119935), 0, StringTable.GetString(119935), 0, StringTable.GetString(50054), 0, StringTable.GetString(553682), 0, StringTable.GetString(553478), 0, StringTable.GetString(892831), 0, _reportDocument) : ReportPrinter.WriteRow(StringTable.GetString(797597), 0, StringTable.GetString(119935), 0, StringTable.GetString(119935), 0, StringTable.GetString(50054), 0, StringTable.GetString(1288120), 0, StringTable.GetString(892861), 0, StringTable.GetString(796544), 0, _reportDocument) : ReportPrinter.WriteRow(StringTable.GetString(1288131), 0, StringTable.GetString(1288154), 0, StringTable.GetString(1288159), 0, StringTable.GetString(759762), 0, StringTable.GetString(1288164), 0, StringTable.GetString(799963), 0, StringTable.GetString(913744) & _significanceLevel & StringTable.GetString(233983), 0, _reportDocument) : _cellBuffer(2) = ValueFormatter.FormatValue(.CategoryCounts(1), 0) : _cellBuffer(3) = ValueFormatter.FormatValue(.CategoryCounts(2), 0)
 
                     Case CountingHelpers.ColumnIndex.Detail, CountingHelpers.ColumnIndex.Subtotal
 
-                        ReportPrinter.ApplyTabStops(_rulers(3), _reportDocument) : ReportPrinter.WriteRow(StringTable.GetString(340985), 0, StringTable.GetString(119935), 0, StringTable.GetString(119935), 0, StringTable.GetString(50054), 0, StringTable.GetString(553682), 0, StringTable.GetString(119935), 0, StringTable.GetString(50054), 0, StringTable.GetString(553478), 0, StringTable.GetString(892831), 0, _reportDocument) : ReportPrinter.WriteRow(StringTable.GetString(797597), 0, StringTable.GetString(119935), 0, StringTable.GetString(119935), 0, StringTable.GetString(50054), 0, StringTable.GetString(1288120), 0, StringTable.GetString(119935), 0, StringTable.GetString(50054), 0, StringTable.GetString(892861), 0, StringTable.GetString(796544), 0, _reportDocument) : ReportPrinter.WriteRow(StringTable.GetString(1288131), 0, StringTable.GetString(1288154), 0, StringTable.GetString(1288159), 0, StringTable.GetString(759762), 0, StringTable.GetString(1288164), 0, StringTable.GetString(337401), 0, StringTable.GetString(387208), 0, StringTable.GetString(799963), 0, StringTable.GetString(913744) & _lowerLimit & StringTable.GetString(233983), 0, _reportDocument) : _cellBuffer(2) = ValueFormatter.FormatValue(.CategoryCounts(1), 0) : _cellBuffer(3) = ValueFormatter.FormatValue(.CategoryCounts(2), 0)
+                        ReportPrinter.ApplyTabStops(_rulers(3), _reportDocument) : ReportPrinter.WriteRow(StringTable.GetString(340985), 0, StringTable.GetString(119935), 0, StringTable.GetString(119935), 0, StringTable.GetString(50054), 0, StringTable.GetString(553682), 0, StringTable.GetString(119935), 0, StringTable.GetString(50054), 0, StringTable.GetString(553478), 0, StringTable.GetString(892831), 0, _reportDocument) : ReportPrinter.WriteRow(StringTable.GetString(797597), 0, StringTable.GetString(119935), 0, StringTable.GetString(119935), 0, StringTable.GetString(50054), 0, StringTable.GetString(1288120), 0, StringTable.GetString(119935), 0, StringTable.GetString(50054), 0, StringTable.GetString(892861), 0, StringTable.GetString(796544), 0, _reportDocument) : ReportPrinter.WriteRow(StringTable.GetString(1288131), 0, StringTable.GetString(1288154), 0, StringTable.GetString(1288159), 0, StringTable.GetString(759762), 0, StringTable.GetString(1288164), 0, StringTable.GetString(337401), 0, StringTable.GetString(387208), 0, StringTable.GetString(799963), 0, StringTable.GetString(913744) & _significanceLevel & StringTable.GetString(233983), 0, _reportDocument) : _cellBuffer(2) = ValueFormatter.FormatValue(.CategoryCounts(1), 0) : _cellBuffer(3) = ValueFormatter.FormatValue(.CategoryCounts(2), 0)
 
                     Case CountingHelpers.ColumnIndex.Summary2
 
-                        ReportPrinter.ApplyTabStops(_rulers(4), _reportDocument) : ReportPrinter.WriteRow(StringTable.GetString(340985), 0, StringTable.GetString(198178), 0, StringTable.GetString(553682), 0, StringTable.GetString(553478), 0, StringTable.GetString(892831), 0, _reportDocument) : ReportPrinter.WriteRow(StringTable.GetString(797597), 0, StringTable.GetString(198178), 0, StringTable.GetString(1288120), 0, StringTable.GetString(892861), 0, StringTable.GetString(796544), 0, _reportDocument) : ReportPrinter.WriteRow(StringTable.GetString(1288131), 0, StringTable.GetString(1288175), 0, StringTable.GetString(1288182), 0, StringTable.GetString(799963), 0, StringTable.GetString(913744) & _lowerLimit & StringTable.GetString(233983), 0, _reportDocument)
+                        ReportPrinter.ApplyTabStops(_rulers(4), _reportDocument) : ReportPrinter.WriteRow(StringTable.GetString(340985), 0, StringTable.GetString(198178), 0, StringTable.GetString(553682), 0, StringTable.GetString(553478), 0, StringTable.GetString(892831), 0, _reportDocument) : ReportPrinter.WriteRow(StringTable.GetString(797597), 0, StringTable.GetString(198178), 0, StringTable.GetString(1288120), 0, StringTable.GetString(892861), 0, StringTable.GetString(796544), 0, _reportDocument) : ReportPrinter.WriteRow(StringTable.GetString(1288131), 0, StringTable.GetString(1288175), 0, StringTable.GetString(1288182), 0, StringTable.GetString(799963), 0, StringTable.GetString(913744) & _significanceLevel & StringTable.GetString(233983), 0, _reportDocument)
 
                     Case CountingHelpers.ColumnIndex.Note, CountingHelpers.ColumnIndex.Footer
 
-                        ReportPrinter.ApplyTabStops(_rulers(5), _reportDocument) : ReportPrinter.WriteRow(StringTable.GetString(340985), 0, StringTable.GetString(198178), 0, StringTable.GetString(553682), 0, StringTable.GetString(119935), 0, StringTable.GetString(50054), 0, StringTable.GetString(553478), 0, StringTable.GetString(892831), 0, _reportDocument) : ReportPrinter.WriteRow(StringTable.GetString(797597), 0, StringTable.GetString(198178), 0, StringTable.GetString(1288120), 0, StringTable.GetString(119935), 0, StringTable.GetString(50054), 0, StringTable.GetString(892861), 0, StringTable.GetString(796544), 0, _reportDocument) : ReportPrinter.WriteRow(StringTable.GetString(1288131), 0, StringTable.GetString(1288175), 0, StringTable.GetString(1288182), 0, StringTable.GetString(337401), 0, StringTable.GetString(387208), 0, StringTable.GetString(799963), 0, StringTable.GetString(913744) & _lowerLimit & StringTable.GetString(233983), 0, _reportDocument)
+                        ReportPrinter.ApplyTabStops(_rulers(5), _reportDocument) : ReportPrinter.WriteRow(StringTable.GetString(340985), 0, StringTable.GetString(198178), 0, StringTable.GetString(553682), 0, StringTable.GetString(119935), 0, StringTable.GetString(50054), 0, StringTable.GetString(553478), 0, StringTable.GetString(892831), 0, _reportDocument) : ReportPrinter.WriteRow(StringTable.GetString(797597), 0, StringTable.GetString(198178), 0, StringTable.GetString(1288120), 0, StringTable.GetString(119935), 0, StringTable.GetString(50054), 0, StringTable.GetString(892861), 0, StringTable.GetString(796544), 0, _reportDocument) : ReportPrinter.WriteRow(StringTable.GetString(1288131), 0, StringTable.GetString(1288175), 0, StringTable.GetString(1288182), 0, StringTable.GetString(337401), 0, StringTable.GetString(387208), 0, StringTable.GetString(799963), 0, StringTable.GetString(913744) & _significanceLevel & StringTable.GetString(233983), 0, _reportDocument)
 
                 End Select
 
@@ -134,17 +134,17 @@ Partial Friend NotInheritable Class ReportBuilder26
                 ReportPrinter.ApplyFormatting(_reportDocument, 0, 0) : _cellBuffer(4) = ValueFormatter.FormatValue(.Count, 0) : _cellBuffer(5) = ValueFormatter.FormatValue(.RunCount, 0) : _cellBuffer(6) = ValueFormatter.FormatValue(.Percent, _percentFormat) : _cellBuffer(7) = ValueFormatter.FormatValue(.Mean, _decimalFormat) : _cellBuffer(8) = ValueFormatter.FormatValue(.Probability1, _rangeFormat)
 
                 ' The value -1.7E+308 in Probability1 leaves the mark empty instead of comparing
-                ' it. A probability below _lowerLimit gets the first mark string, anything else
+                ' it. A probability below _significanceLevel gets the first mark string, anything else
                 ' the second.
-                If .Probability1 <> -1.7E+308 Then _cellBuffer(9) = If(.Probability1 < _lowerLimit, StringTable.GetString(199614), StringTable.GetString(199621)) Else _cellBuffer(9) = ""
+                If .Probability1 <> -1.7E+308 Then _cellBuffer(9) = If(.Probability1 < _significanceLevel, StringTable.GetString(199614), StringTable.GetString(199621)) Else _cellBuffer(9) = ""
 
                 _cellBuffer(10) = ValueFormatter.FormatValue(.Probability2, _rangeFormat)
 
-                If .Probability1 <> -1.7E+308 Then _cellBuffer(11) = If(.Probability2 < _lowerLimit, StringTable.GetString(199614), StringTable.GetString(199621)) Else _cellBuffer(11) = ""
+                If .Probability1 <> -1.7E+308 Then _cellBuffer(11) = If(.Probability2 < _significanceLevel, StringTable.GetString(199614), StringTable.GetString(199621)) Else _cellBuffer(11) = ""
 
                 _cellBuffer(12) = ValueFormatter.FormatValue(.Probability3, _rangeFormat)
 
-                If .Probability1 <> -1.7E+308 Then _cellBuffer(13) = If(.Probability3 < _lowerLimit, StringTable.GetString(199614), StringTable.GetString(199621)) Else _cellBuffer(13) = ""
+                If .Probability1 <> -1.7E+308 Then _cellBuffer(13) = If(.Probability3 < _significanceLevel, StringTable.GetString(199614), StringTable.GetString(199621)) Else _cellBuffer(13) = ""
 
                 ' Each of the three rows pairs one label with one probability and its mark: tmp1
                 ' with cells 8/9, TeX1 with 10/11, TeX2 with 12/13.

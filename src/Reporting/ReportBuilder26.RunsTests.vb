@@ -182,9 +182,9 @@ Partial Friend NotInheritable Class ReportBuilder26
                         Case CountingHelpers.ReportKind.Full, CountingHelpers.ReportKind.Body
                             Select Case item
                                 Case CountingHelpers.ColumnIndex.Title
-                                    ' The exact test runs only up to _upperLimit values; above
+                                    ' The exact test runs only up to _exactTestLimit values; above
                                     ' that, only the normal tests fill their rows.
-                                    If .Count <= _upperLimit Then
+                                    If .Count <= _exactTestLimit Then
                                         CountingHelpers.ExactTwoCategoryTest(_variableRecords(1))
                                     End If
                                 Case CountingHelpers.ColumnIndex.Detail
@@ -215,7 +215,7 @@ Partial Friend NotInheritable Class ReportBuilder26
 
                     Select Case upDownItem
                         Case CountingHelpers.ColumnIndex.Summary2
-                            If .Count <= _upperLimit Then
+                            If .Count <= _exactTestLimit Then
                                 CountingHelpers.ExactUpDownTest(_variableRecords(4))
                             End If
                         Case CountingHelpers.ColumnIndex.Note

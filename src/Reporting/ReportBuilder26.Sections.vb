@@ -88,7 +88,7 @@ Partial Friend NotInheritable Class ReportBuilder26
 
     ''' <summary>
     ''' The sequence plot: each value (or category code) against its place in the sequence, joined,
-    ''' with the centre as a second line in the numeric design; its picture is counted in _plotStyle
+    ''' with the centre as a second line in the numeric design; its picture is counted in _pictureCount
     ''' and named in _sectionTitles.
     ''' </summary>
     Private Sub BuildChartData()
@@ -122,7 +122,7 @@ Partial Friend NotInheritable Class ReportBuilder26
         sp.NumRows = data.GetUpperBound(0)
         sp.Labels.T = _statistics.VariableLabel
         sp.Labels.Y = _statistics.VariableLabel
-        PlotWriter2.AddMetaFile(sp, _plotStyle, _sectionTitles, "RunsPlot")
+        PlotWriter2.AddMetaFile(sp, _pictureCount, _sectionTitles, "RunsPlot")
         PlotWriter2.DrawScatterPlot(sp, data, True)
     End Sub
 

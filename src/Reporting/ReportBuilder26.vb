@@ -6,7 +6,7 @@ Partial Friend NotInheritable Class ReportBuilder26
     Private _currentCell As Object
     Private _sectionTitles(1) As String, _columnLabels() As String
     Private _distinctCount, _lineSpacing As Integer
-    Private _plotStyle As Integer, _sectionStarts() As Integer
+    Private _pictureCount As Integer, _sectionStarts() As Integer
     Private _reportDocument As ReportTypes.HeType
     Private _variableInfo As ImportModels.VarInfoType
     Private _selectedValue As Object
@@ -19,9 +19,9 @@ Partial Friend NotInheritable Class ReportBuilder26
     Private _plotSeries() As ReportTypes.CellRecord
 
     Private _notesPanel As FENBEFEN.PanelFrm
-    Private _startColumn As Integer, _decimalPlaces As Integer, _lowerBound As Integer, _upperBound As Integer
-    Private _tableWidth As Integer, _tableHeight As Integer
-    Private _cellPadding As Integer, _borderWidth As Integer
+    Private _startColumn As Integer, _headerStyle As Integer, _lowerBound As Integer, _upperBound As Integer
+    Private _showSummaryTable As Integer, _showDetailTable As Integer
+    Private _showPrimarySections As Integer, _showChartData As Integer
     Private _rulers(2) As ReportTypes.RulerType
     Private _cellBuffer() As Object
     Private _reportName As String
@@ -29,8 +29,8 @@ Partial Friend NotInheritable Class ReportBuilder26
     Private _rangeFormat As String, _modeFormat As String, _percentageFormat As String
     Private _sectionCount As Integer
     Private _footerText As String
-    Private _lowerLimit As Double, _upperLimit As Double
-    Private _columnCount As Integer
+    Private _significanceLevel As Double, _exactTestLimit As Double
+    Private _headerFlag As Integer
     Private _reportStyle As MatrixPrinter.Justification
     Private _reportAlignment As MatrixPrinter.ColumnWidthMode
     Private _headerText As String
@@ -63,7 +63,7 @@ Partial Friend NotInheritable Class ReportBuilder26
 
         Dim boundText As String
 
-        _plotStyle = 0
+        _pictureCount = 0
         ReportSettings.PageLayout.CurrentPage = 0
 
         _rowCount = CellWriter.GetCount()
@@ -111,9 +111,9 @@ Partial Friend NotInheritable Class ReportBuilder26
         'Alternative Hypothesis
         _statistics.FirstAlternative = _plotSeries(5).ParagraphValues(0) ' first alternative
         _statistics.SecondAlternative = _plotSeries(6).ParagraphValues(0) ' second alternative
-        _tableWidth = _plotSeries(8).ParagraphValues(0) 'Show observed Power
-        _tableHeight = _plotSeries(9).ParagraphValues(0) 'Plot Power Curve
-        _cellPadding = _plotSeries(10).ParagraphValues(0) 'Calculate confidence interval
+        _showSummaryTable = _plotSeries(8).ParagraphValues(0) 'Show observed Power
+        _showDetailTable = _plotSeries(9).ParagraphValues(0) 'Plot Power Curve
+        _showPrimarySections = _plotSeries(10).ParagraphValues(0) 'Calculate confidence interval
         For flagIndex As Integer = 1 To 4    'Shared X-Y Items
             _sectionFlags(flagIndex) = _plotSeries(flagIndex + 40).ParagraphValues(0)
         Next
@@ -133,21 +133,21 @@ Partial Friend NotInheritable Class ReportBuilder26
             _variableRecords(6).Selected = _plotSeries(16).ParagraphValues(0)      '--- second jump is alpha
         End If
 
-        _lowerLimit = MathHelper.ReadDouble(_plotSeries(17).ParagraphValues(0))
+        _significanceLevel = MathHelper.ReadDouble(_plotSeries(17).ParagraphValues(0))
         ' Values outside the open interval (0, 1) fall back to 0.05. For example, 0, 1 and 1.5 all
         ' become 0.05, while 0.1 stays 0.1.
-        _lowerLimit = IIf(_lowerLimit <= 0 Or _lowerLimit >= 1, 0.05, _lowerLimit)
-        _upperLimit = MathHelper.ReadDouble(_plotSeries(18).ParagraphValues(0)) 'Delta0 info must be loaded
+        _significanceLevel = IIf(_significanceLevel <= 0 Or _significanceLevel >= 1, 0.05, _significanceLevel)
+        _exactTestLimit = MathHelper.ReadDouble(_plotSeries(18).ParagraphValues(0)) 'Delta0 info must be loaded
         ' Zero or negative values fall back to 5000.
-        _upperLimit = IIf(_upperLimit <= 0, 5000, _upperLimit)
+        _exactTestLimit = IIf(_exactTestLimit <= 0, 5000, _exactTestLimit)
 
         'Ruler Vars (Posn 19-30)
         _startColumn = _plotSeries(19).ParagraphValues(0)                                    ' caption font
-        _decimalPlaces = _plotSeries(20).ParagraphValues(0)                                    ' numbers/symbols font
+        _headerStyle = _plotSeries(20).ParagraphValues(0)                                    ' numbers/symbols font
         _reportStyle = _plotSeries(45).ParagraphValues(0)
         _reportAlignment = _plotSeries(46).ParagraphValues(0)
         _headerText = _plotSeries(48).ParagraphValues(0)
-        _columnCount = _plotSeries(49).ParagraphValues(0)
+        _headerFlag = _plotSeries(49).ParagraphValues(0)
         _activeTab = _plotSeries(50).ParagraphValues(0)
 
 
@@ -161,7 +161,7 @@ Partial Friend NotInheritable Class ReportBuilder26
         _percentageFormat = ValueFormatter.GetFormat(_plotSeries(26).ParagraphValues(0), _sectionCount)    '25 Char z-axis
 
 
-        _borderWidth = _plotSeries(30).ParagraphValues(0) ' Ruler above?
+        _showChartData = _plotSeries(30).ParagraphValues(0) ' Ruler above?
 
         ' These are settings positions, not values read from settings.
         _lowerBound = 31 ' posn column of number of samples radio buttons
@@ -197,32 +197,32 @@ Partial Friend NotInheritable Class ReportBuilder26
 
             ' Integer flags from settings act as booleans here, so any nonzero value enables the
             ' section.
-            If _tableWidth Then
+            If _showSummaryTable Then
                 BuildSummaryTable() ' Observed and Required Power
             End If
 
             ' Reset for each variable, so the ruler block below runs only if BuildChartData raised
-            ' _plotStyle for this variable.
-            _plotStyle = 0
+            ' _pictureCount for this variable.
+            _pictureCount = 0
             'Auxiliary Statistics
-            If _borderWidth Then
+            If _showChartData Then
                 BuildChartData()
             End If
 
             If _errorMessage <> "" Then GoTo L2
 
             'Put row labels into table structure
-            If _plotStyle > 0 Then
+            If _pictureCount > 0 Then
                 ReportPrinter.SetRulerSingleTabStop(_rulers(0), 2, 0.5, 4, 0, 0)
                 _reportDocument.TitleRuler = _rulers(0)
                 _reportDocument.PictureSizeFlag = 12
                 _reportDocument.FirstSectionTitle = 1
-                ReportPrinter.WritePictureSection(_plotStyle, StringTable.GetString(727269) & _reportName, 2, 1, 1, _sectionTitles, _distinctCount, _columnLabels, _rulers, _sectionList, _reportDocument)
+                ReportPrinter.WritePictureSection(_pictureCount, StringTable.GetString(727269) & _reportName, 2, 1, 1, _sectionTitles, _distinctCount, _columnLabels, _rulers, _sectionList, _reportDocument)
                 ReportPrinter.ReserveSectionSlots(0, _distinctCount, _sectionList, _columnLabels)
                 ReportPrinter.WriteBlankLine(_reportDocument)
             End If
 
-            If _tableHeight Then
+            If _showDetailTable Then
                 BuildDetailTable() 'Power Plots
             End If
 
@@ -231,7 +231,7 @@ Partial Friend NotInheritable Class ReportBuilder26
                 RenderSection(section)
             Next
 
-            If _cellPadding Then
+            If _showPrimarySections Then
                 BuildPrimarySections() 'Confidence intervals
                 ' Secondary interval sections exist only in Full mode, matching the items read
                 ' above.
