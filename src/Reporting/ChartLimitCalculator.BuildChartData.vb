@@ -36,7 +36,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
         ReDim _tickValues(SubgroupCount), MeanMatrix(SubgroupCount, 3), _offsetGrid(SubgroupCount, 3)
         ReDim _rotationGrid(SubgroupCount, 3), ScaleMatrix(SubgroupCount, 3), _sectionGridC(SubgroupCount, 3)
         ReDim _plotPoints(SubgroupCount), _plotXs(SubgroupCount), _plotYs(SubgroupCount)
-        If _decimalPlaces = 1 Then
+        If _buildPass = 1 Then
             ReDim _sectionGridB(SubgroupCount, 3), _transformA(SubgroupCount, 3)
         End If
         ReDim _plotWeights(SubgroupCount), _plotZs(SubgroupCount)
@@ -161,7 +161,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                     Else
                         _footerNames(Parameters.obscount) = ""
                     End If
-                    _columnCount = 0
+                    _subgroupValueCount = 0
                     _weightD = 0
                     _transformLimit = 1.7E+308
                     _transformStep = -1.7E+308
@@ -177,24 +177,24 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                             Call MathHelper.WidenRange(_weightA, _intercept, _slope)
                             Call MathHelper.WidenRange(_weightA, _transformLimit, _transformStep)
                             _weightD += _extraValuesB(_seriesCount)
-                            _columnCount = _columnCount + 1
-                            Subgroups(SubgroupIndex).RawData(_columnCount) = _weightA
+                            _subgroupValueCount = _subgroupValueCount + 1
+                            Subgroups(SubgroupIndex).RawData(_subgroupValueCount) = _weightA
                         End If
                     Next
-                    Subgroups(SubgroupIndex).NumRawData = _columnCount
-                    ReDim Preserve Subgroups(SubgroupIndex).RawData(_columnCount)
+                    Subgroups(SubgroupIndex).NumRawData = _subgroupValueCount
+                    ReDim Preserve Subgroups(SubgroupIndex).RawData(_subgroupValueCount)
                     '---Compute range of this subgroup and update arrays
                     Subgroups(SubgroupIndex).Range = _transformStep - _transformLimit
                     ' Per-segment totals: subgroup count, value count, value sum and range sum.
                     If Row > 0 Then
                         Parameters.Count(Row) += 1
-                        _rankOrder(Row) += _columnCount
+                        _rankOrder(Row) += _subgroupValueCount
                         MeanStdMatrix(Row, 1) += _weightD
                         _coefficients(Row) += Subgroups(SubgroupIndex).Range
                     End If
-                    Subgroups(SubgroupIndex).Count = _columnCount
+                    Subgroups(SubgroupIndex).Count = _subgroupValueCount
                     '---Compute mean of this subgroup
-                    _weightD /= _columnCount
+                    _weightD /= _subgroupValueCount
                     Subgroups(SubgroupIndex).xbar = _weightD
                     ' -1.7E+308 marks the MA and EWMA fields as not computed yet.
                     If Parameters.ShowMA = 1 Then
@@ -214,56 +214,56 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                     End If
                     Call MathHelper.WidenRange(Subgroups(SubgroupIndex).Range, MinLowerRange, MaxUpperRange)
                     Call MathHelper.WidenRange(Subgroups(SubgroupIndex).xbar, _plotMin, _plotMax)
-                    If _columnCount > 0 And Row > 0 Then
-                        If _columnCount < Parameters.mincount(Row) Then
-                            Parameters.mincount(Row) = _columnCount
+                    If _subgroupValueCount > 0 And Row > 0 Then
+                        If _subgroupValueCount < Parameters.mincount(Row) Then
+                            Parameters.mincount(Row) = _subgroupValueCount
                         End If
                     End If
-                    If _columnCount > Parameters.MaxCount Then
-                        Parameters.MaxCount = _columnCount
+                    If _subgroupValueCount > Parameters.MaxCount Then
+                        Parameters.MaxCount = _subgroupValueCount
                     End If
-                    If Row > 0 AndAlso _columnCount > _plotIndices(Row) Then
-                        _plotIndices(Row) = _columnCount
+                    If Row > 0 AndAlso _subgroupValueCount > _plotIndices(Row) Then
+                        _plotIndices(Row) = _subgroupValueCount
                     End If
                     If Row > 0 Then
                         _optionOffsets(Row) = _optionOffsets(Row) + 1
                     End If
-                    If _columnCount > 1 Then
+                    If _subgroupValueCount > 1 Then
                         If Row > 0 Then
                             _optionValues(Row) = _optionValues(Row) + 1
                         End If
-                        ' The _groupIndex flag skips the first present value, so _plotYs grows by
+                        ' The _pastFirstValue flag skips the first present value, so _plotYs grows by
                         ' n - 1 per subgroup. _plotXs over _plotYs is then the pooled variance.
                         ' Example: subgroups of 3 and 4 values add 2 + 3 = 5 degrees of freedom.
-                        _groupIndex = 0
+                        _pastFirstValue = 0
                         Subgroups(SubgroupIndex).SD = 0
                         For _seriesCount = 1 To Parameters.NumVars
                             If Not _flagArray(_seriesCount) Then
-                                _tickSpacing = (_extraValuesB(_seriesCount) - _weightD)
-                                _tickSpacing = _tickSpacing * _tickSpacing
-                                Subgroups(SubgroupIndex).SSTotal += _tickSpacing
+                                _deviation = (_extraValuesB(_seriesCount) - _weightD)
+                                _deviation = _deviation * _deviation
+                                Subgroups(SubgroupIndex).SSTotal += _deviation
                                 If Row > 0 Then
-                                    _plotXs(Row) += _tickSpacing
+                                    _plotXs(Row) += _deviation
                                 End If
-                                Subgroups(SubgroupIndex).SD += _tickSpacing
-                                If _groupIndex = 1 Then
+                                Subgroups(SubgroupIndex).SD += _deviation
+                                If _pastFirstValue = 1 Then
                                     Subgroups(SubgroupIndex).SsTotalCount += 1
                                     If Row > 0 Then
                                         _plotYs(Row) += 1.0
                                     End If
                                 End If
-                                _groupIndex = 1
+                                _pastFirstValue = 1
                             End If
                         Next
                         ' Only subgroups with spread reach the block below, but every subgroup adds
                         ' its degrees of freedom to _plotWeights, so the pooled SD at 480 counts
                         ' constant subgroups too.
-                        If Row > 0 Then _plotWeights(Row) += _columnCount - 1
+                        If Row > 0 Then _plotWeights(Row) += _subgroupValueCount - 1
                         If Subgroups(SubgroupIndex).SD > 0.0 Then
                             ' Sample SD with an n - 1 divisor. Example: 2, 4, 6 give mean 4,
                             ' squared deviations summing to 8, SD = sqrt(8 / 2) = 2.
-                            Subgroups(SubgroupIndex).SD = Math.Sqrt(Subgroups(SubgroupIndex).SD / (_columnCount - 1))
-                            If Row > 0 Then _plotZs(Row) += Subgroups(SubgroupIndex).SD * Subgroups(SubgroupIndex).SD * (_columnCount - 1)
+                            Subgroups(SubgroupIndex).SD = Math.Sqrt(Subgroups(SubgroupIndex).SD / (_subgroupValueCount - 1))
+                            If Row > 0 Then _plotZs(Row) += Subgroups(SubgroupIndex).SD * Subgroups(SubgroupIndex).SD * (_subgroupValueCount - 1)
                             Call MathHelper.WidenRange(Subgroups(SubgroupIndex).SD, _skewAngle, _rotationAngle)
                             If Row > 0 Then
                                 _tickValues(Row) += Subgroups(SubgroupIndex).SD
@@ -353,7 +353,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                                 _footerNames(Parameters.obscount) = ""
                             End If
 
-                            _columnCount = 0
+                            _subgroupValueCount = 0
                             _weightD = 0
                             _transformLimit = 1.7E+308
                             _transformStep = -1.7E+308
@@ -368,23 +368,23 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                                     Call MathHelper.WidenRange(_weightA, _transformLimit, _transformStep)
 
                                     _weightD += _extraValuesB(_seriesCount)
-                                    _columnCount = _columnCount + 1
-                                    Subgroups(SubgroupIndex).RawData(_columnCount) = _weightA
+                                    _subgroupValueCount = _subgroupValueCount + 1
+                                    Subgroups(SubgroupIndex).RawData(_subgroupValueCount) = _weightA
                                 End If
                             Next
-                            Subgroups(SubgroupIndex).NumRawData = _columnCount
-                            ReDim Preserve Subgroups(SubgroupIndex).RawData(_columnCount)
+                            Subgroups(SubgroupIndex).NumRawData = _subgroupValueCount
+                            ReDim Preserve Subgroups(SubgroupIndex).RawData(_subgroupValueCount)
                             '---Compute range of this subgroup and update arrays
                             Subgroups(SubgroupIndex).Range = _transformStep - _transformLimit
                             If Row > 0 Then
                                 Parameters.Count(Row) += 1
-                                _rankOrder(Row) += _columnCount
+                                _rankOrder(Row) += _subgroupValueCount
                                 MeanStdMatrix(Row, 1) += _weightD
                                 _coefficients(Row) += Subgroups(SubgroupIndex).Range
                             End If
-                            Subgroups(SubgroupIndex).Count = _columnCount
+                            Subgroups(SubgroupIndex).Count = _subgroupValueCount
                             '---Compute mean of this subgroup
-                            _weightD /= _columnCount
+                            _weightD /= _subgroupValueCount
                             Subgroups(SubgroupIndex).xbar = _weightD
                             If Parameters.ShowMA = 1 Then
                                 Subgroups(SubgroupIndex).Ewmaxbar = -1.7E+308
@@ -404,49 +404,49 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                             Call MathHelper.WidenRange(Subgroups(SubgroupIndex).Range, MinLowerRange, MaxUpperRange)
                             Call MathHelper.WidenRange(Subgroups(SubgroupIndex).xbar, _plotMin, _plotMax)
 
-                            If _columnCount > 0 And Row > 0 Then
-                                If _columnCount < Parameters.mincount(Row) Then
-                                    Parameters.mincount(Row) = _columnCount
+                            If _subgroupValueCount > 0 And Row > 0 Then
+                                If _subgroupValueCount < Parameters.mincount(Row) Then
+                                    Parameters.mincount(Row) = _subgroupValueCount
                                 End If
                             End If
-                            If _columnCount > Parameters.MaxCount Then
-                                Parameters.MaxCount = _columnCount
+                            If _subgroupValueCount > Parameters.MaxCount Then
+                                Parameters.MaxCount = _subgroupValueCount
                             End If
-                            If Row > 0 AndAlso _columnCount > _plotIndices(Row) Then
-                                _plotIndices(Row) = _columnCount
+                            If Row > 0 AndAlso _subgroupValueCount > _plotIndices(Row) Then
+                                _plotIndices(Row) = _subgroupValueCount
                             End If
                             If Row > 0 Then
                                 _optionOffsets(Row) = _optionOffsets(Row) + 1
                             End If
-                            If _columnCount > 1 Then
+                            If _subgroupValueCount > 1 Then
                                 If Row > 0 Then
                                     _optionValues(Row) = _optionValues(Row) + 1
                                 End If
-                                _groupIndex = 0
+                                _pastFirstValue = 0
                                 Subgroups(SubgroupIndex).SD = 0
                                 For _seriesCount = 1 To Parameters.NumVars
                                     If Not _valueEntries(_seriesCount).IsMissing Then
 
-                                        _tickSpacing = (_extraValuesB(_seriesCount) - _weightD)
-                                        _tickSpacing = _tickSpacing * _tickSpacing
-                                        Subgroups(SubgroupIndex).SSTotal += _tickSpacing
+                                        _deviation = (_extraValuesB(_seriesCount) - _weightD)
+                                        _deviation = _deviation * _deviation
+                                        Subgroups(SubgroupIndex).SSTotal += _deviation
                                         If Row > 0 Then
-                                            _plotXs(Row) += _tickSpacing
+                                            _plotXs(Row) += _deviation
                                         End If
-                                        Subgroups(SubgroupIndex).SD += _tickSpacing
-                                        If _groupIndex = 1 Then
+                                        Subgroups(SubgroupIndex).SD += _deviation
+                                        If _pastFirstValue = 1 Then
                                             Subgroups(SubgroupIndex).SsTotalCount += 1
                                             If Row > 0 Then
                                                 _plotYs(Row) += 1.0
                                             End If
                                         End If
-                                        _groupIndex = 1
+                                        _pastFirstValue = 1
                                     End If
                                 Next
-                                If Row > 0 Then _plotWeights(Row) += _columnCount - 1
+                                If Row > 0 Then _plotWeights(Row) += _subgroupValueCount - 1
                                 If Subgroups(SubgroupIndex).SD > 0.0 Then
-                                    Subgroups(SubgroupIndex).SD = Math.Sqrt(Subgroups(SubgroupIndex).SD / (_columnCount - 1))
-                                    If Row > 0 Then _plotZs(Row) += Subgroups(SubgroupIndex).SD * Subgroups(SubgroupIndex).SD * (_columnCount - 1)
+                                    Subgroups(SubgroupIndex).SD = Math.Sqrt(Subgroups(SubgroupIndex).SD / (_subgroupValueCount - 1))
+                                    If Row > 0 Then _plotZs(Row) += Subgroups(SubgroupIndex).SD * Subgroups(SubgroupIndex).SD * (_subgroupValueCount - 1)
                                     Call MathHelper.WidenRange(Subgroups(SubgroupIndex).SD, _skewAngle, _rotationAngle)
                                     If Row > 0 Then
                                         _tickValues(Row) += Subgroups(SubgroupIndex).SD
@@ -516,7 +516,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
 
             If _plotYs(Row) > 1.0 Then
                 _plotPoints(Row) = _plotXs(Row) / _plotYs(Row)
-                If _decimalPlaces = 1 Then
+                If _buildPass = 1 Then
                     _sectionGridB(Row, 1) = If(_plotWeights(Row) > 0, Math.Sqrt(_plotZs(Row) / _plotWeights(Row)), 0.0)
                 End If
             Else
@@ -530,13 +530,13 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                 With _panel
                     Call NoteWriter.AppendText(.RichTextBox_Notes, _labels(133))
                 End With
-                _gridRows = 0
-                _decayRate = 0.0
-                _pixelHeight = -1.7E+308
+                _movingRangeCount = 0
+                _movingRangeSum = 0.0
+                _previousMean = -1.7E+308
                 ' Each present xbar is compared with the previous present one, and the first gets
                 ' the -1.7E+308 marker instead of a range. Example: 5, 7, 4 give ranges 2 and 3,
                 ' mean 2.5. The loop covers all subgroups regardless of segment, so every segment
-                ' gets the same _pageMargin.
+                ' gets the same _meanMovingRange.
                 For SubgroupIndex = 1 To Parameters.obscount
                     If SubgroupIndex Mod 1000 = 0 Then
                         Call ProgressReporter.DoEvents()
@@ -545,27 +545,27 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                         End With
                     End If
 
-                    _plotGap = Subgroups(SubgroupIndex).xbar
+                    _subgroupMean = Subgroups(SubgroupIndex).xbar
                     ' Here -1.7E+308 means "no value", both when there is no previous point yet
                     ' and when a subgroup mean is not set.
-                    If _pixelHeight <> -1.7E+308 And _plotGap <> -1.7E+308 Then
-                        _gridRows = _gridRows + 1
-                        Subgroups(SubgroupIndex).Range = Math.Abs(_pixelHeight - _plotGap)
+                    If _previousMean <> -1.7E+308 And _subgroupMean <> -1.7E+308 Then
+                        _movingRangeCount = _movingRangeCount + 1
+                        Subgroups(SubgroupIndex).Range = Math.Abs(_previousMean - _subgroupMean)
                         Call MathHelper.WidenRange(Subgroups(SubgroupIndex).Range, MinLowerRange, MaxUpperRange)
-                        _decayRate += Subgroups(SubgroupIndex).Range
+                        _movingRangeSum += Subgroups(SubgroupIndex).Range
                     Else
                         Subgroups(SubgroupIndex).Range = -1.7E+308
                     End If
 
-                    If _plotGap <> -1.7E+308 Then
-                        _pixelHeight = _plotGap
+                    If _subgroupMean <> -1.7E+308 Then
+                        _previousMean = _subgroupMean
                     End If
                 Next
                 Call ProgressReporter.DoEvents()
-                If _gridRows > 0 Then
-                    _pageMargin = _decayRate / _gridRows
+                If _movingRangeCount > 0 Then
+                    _meanMovingRange = _movingRangeSum / _movingRangeCount
                 Else
-                    _pageMargin = 0.0
+                    _meanMovingRange = 0.0
                 End If
             End If
 
@@ -589,9 +589,9 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                     _offsetGrid(Row, 2) = _offsetGrid(Row, 3)
                     _offsetGrid(Row, 1) = _sectionGridB(Row, 1)
                 Else
-                    _matrixB(Row, 2) = _pageMargin
-                    _matrixB(Row, 3) = _pageMargin
-                    _matrixB(Row, 1) = _pageMargin
+                    _matrixB(Row, 2) = _meanMovingRange
+                    _matrixB(Row, 3) = _meanMovingRange
+                    _matrixB(Row, 1) = _meanMovingRange
                     _offsetGrid(Row, 3) = 0.0
                     _offsetGrid(Row, 2) = 0.0
                     If _rawData(Row) > 1.0 Then
@@ -630,7 +630,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
             ' Column 0 sigma: _sortOrder 0 gives none and StageType 0 gives one value for all
             ' segments. Otherwise it comes per segment from _weightValues, and segments past
             ' _endIndex reuse the entry at _startIndex.
-            If _decimalPlaces = 1 Then
+            If _buildPass = 1 Then
                 If _sortOrder = 0 Then
                     _sectionGridB(Row, 0) = 0.0
                 ElseIf Parameters.StageType = 0 Then
@@ -654,7 +654,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
 
             ' Same choice for the centre line. Segments past _startIndex reuse the entry at
             ' _startIndex.
-            If _decimalPlaces = 1 Then
+            If _buildPass = 1 Then
                 If Parameters.FixedMeanInt = 0 Then
                     _transformA(Row, 0) = 0.0
                 ElseIf Parameters.StageType = 0 Then
@@ -686,7 +686,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
 
         ' This runs only after every segment is filled, so column 0 can be overwritten with the
         ' chosen sigma. The centre becomes the grand mean unless a fixed mean is set.
-        If _decimalPlaces = 1 Then
+        If _buildPass = 1 Then
             For Row = 1 To SubgroupCount
                 _sectionGridB(Row, 0) = ScaleMatrix(Row, Column)
                 If Parameters.FixedMeanInt = 0 Then
@@ -697,7 +697,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
             Next
         End If
 
-        If _decimalPlaces = 2 Then
+        If _buildPass = 2 Then
             If SubgroupCount > 1 Then
                 prevSegment = Subgroups(1).Segment
                 For k = 1 To Parameters.obscount

@@ -2,7 +2,7 @@ Namespace Reporting
     Partial Friend NotInheritable Class ChartLimitCalculator
 
         ''' <summary>
-        ''' Notes are written first. A whole-chart section follows only when _decimalPlaces = 2,
+        ''' Notes are written first. A whole-chart section follows only when _buildPass = 2,
         ''' then one section per subgroup. The remaining slots are reserved last.
         ''' </summary>
         Private Sub BuildReport()
@@ -10,7 +10,7 @@ Namespace Reporting
             Dim d() As String
             NoteWriter.AppendText(_panel.RichTextBox_Notes, _labels(33))
             NoteWriter.AppendText(_panel.RichTextBox_Notes, _labels(46))
-            If _decimalPlaces = 2 Then
+            If _buildPass = 2 Then
                 If Parameters.ShowMA <> 0 Then
                     _currentPass = 1
                     GenerateChartReport()
@@ -36,7 +36,7 @@ Namespace Reporting
             End If
             ' Row is a field rather than a local, so after the loop it holds SubgroupCount + 1.
             For Row = 1 To SubgroupCount
-                If _decimalPlaces = 1 Then
+                If _buildPass = 1 Then
                     If Parameters.InputType = 1 Then
                         If Parameters.CalcRows.RowKeepMethod = 0 Then
                             _rowLabel = StringTable.GetString(987166) & Parameters.CalcRows.rFirst(Row) & StringTable.GetString(920361) & Parameters.CalcRows.RLast(Row)
@@ -54,10 +54,10 @@ Namespace Reporting
                         BuildReportLayout()
                     End If
                 End If
-                ' This runs on every iteration, whatever _decimalPlaces is, so pass 2 stays in
+                ' This runs on every iteration, whatever _buildPass is, so pass 2 stays in
                 ' effect after the loop.
                 _currentPass = 2
-                If _decimalPlaces = 2 Then
+                If _buildPass = 2 Then
                     If Parameters.InputType = 1 Then
                         If Parameters.CalcRows.RowKeepMethod = 0 Then
                             _rowLabel = StringTable.GetString(987166) & Parameters.CalcRows.rFirst(Row) & StringTable.GetString(920361) & Parameters.CalcRows.RLast(Row)

@@ -103,21 +103,21 @@ Partial Friend NotInheritable Class ChartLimitCalculator
         End If
         NoteWriter.AppendText(_panel.RichTextBox_Notes, _labels(49))
         _optionLimits(1) = 1
-        For _pageNumber = 1 To Parameters.obscount
-            If (_pageNumber Mod 1000 = 0) Then
+        For _subgroupNumber = 1 To Parameters.obscount
+            If (_subgroupNumber Mod 1000 = 0) Then
                 ProgressReporter.DoEvents()
 
-                NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & _pageNumber)
+                NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & _subgroupNumber)
             End If
             ' The subgroup mean goes to column 1 and the range or SD to column 2, both on the
             ' subgroup's own Row.
-            Call CellWriter.WriteStorageValue(Subgroups(_pageNumber).xbar, 1, 1, Subgroups(_pageNumber).Row, _optionLimits, _plotCells)
+            Call CellWriter.WriteStorageValue(Subgroups(_subgroupNumber).xbar, 1, 1, Subgroups(_subgroupNumber).Row, _optionLimits, _plotCells)
             If Parameters.RangeChart = 0 Then
-                Call CellWriter.WriteStorageValue(Subgroups(_pageNumber).Range, 2, 1, Subgroups(_pageNumber).Row, _optionLimits, _plotCells)
+                Call CellWriter.WriteStorageValue(Subgroups(_subgroupNumber).Range, 2, 1, Subgroups(_subgroupNumber).Row, _optionLimits, _plotCells)
             Else
-                Call CellWriter.WriteStorageValue(Subgroups(_pageNumber).SD, 2, 1, Subgroups(_pageNumber).Row, _optionLimits, _plotCells)
+                Call CellWriter.WriteStorageValue(Subgroups(_subgroupNumber).SD, 2, 1, Subgroups(_subgroupNumber).Row, _optionLimits, _plotCells)
             End If
-        Next _pageNumber
+        Next _subgroupNumber
 
     End Sub
 

@@ -58,17 +58,17 @@ Partial Friend NotInheritable Class ChartLimitCalculator
             _extraTitle = ""
             If (.InputType = 0) Then
                 ' The parsed first value stays as RespVar when ReadVariables resolves no variable.
-                ' In that case _reportIndex stays 0. The same pattern holds for the subgroup,
+                ' In that case _responseObservationCount stays 0. The same pattern holds for the subgroup,
                 ' filter, stage, label and point-label variables below.
                 .RespVar = SpecParser.ReadFirstValue(0, _cellTypes(208).Values(0))
                 ReDim _factorsB(1)
                 Call CellWriter.ReadVariables(_cellTypes(208).Values(0), 0, 0, _tableCount, _factorsB)
-                _reportIndex = 0
+                _responseObservationCount = 0
                 If (_tableCount > 0) Then
                     .RespVar = _factorsB(1).Var.VarNo
                     .RespVarFormat = _factorsB(1).Var.Format
                     .RespVarDataType = _factorsB(1).Var.DataType
-                    _reportIndex = CellWriter.CountObservations(.RespVar, _lastRow)
+                    _responseObservationCount = CellWriter.CountObservations(.RespVar, _lastRow)
                     _extraTitle = _factorsB(1).VarName
                 End If
                 .SubgroupType = _cellTypes(225).Values(0)
@@ -96,12 +96,12 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                     ReDim _factorsG(1)
                     Call CellWriter.ReadVariables(_cellTypes(217).Values(0), _
                     0, 0, _dimensionOffset, _factorsG)
-                    _sampleCount = 0
+                    _keepRowsCalcOneCount = 0
                     If (_dimensionOffset) > 0 Then
                         .KeepRowsCalcOneVar = _factorsG(1).Var.VarNo
                         .KeepRowsCalcOneVarFormat = _factorsG(1).Var.Format
                         .KeepRowsCalcOneVarDataType = _factorsG(1).Var.DataType
-                        _sampleCount = CellWriter.CountObservations(.KeepRowsCalcOneVar, _lastRow)
+                        _keepRowsCalcOneCount = CellWriter.CountObservations(.KeepRowsCalcOneVar, _lastRow)
                     End If
                     .KeepRowsCalcOneVal = _cellTypes(218).Values(0)
                 End If
@@ -110,12 +110,12 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                     ReDim _factorsH(1)
                     Call CellWriter.ReadVariables(_cellTypes(219).Values(0), _
                     0, 0, _dimensionStep, _factorsH)
-                    _groupCount2 = 0
+                    _removeRowsCalcOneCount = 0
                     If (_dimensionStep) > 0 Then
                         .RemoveRowsCalcOneVar = _factorsH(1).Var.VarNo
                         .RemoveRowsCalcOneVarFormat = _factorsH(1).Var.Format
                         .RemoveRowsCalcOneVarDataType = _factorsH(1).Var.DataType
-                        _groupCount2 = CellWriter.CountObservations(.RemoveRowsCalcOneVar, _lastRow)
+                        _removeRowsCalcOneCount = CellWriter.CountObservations(.RemoveRowsCalcOneVar, _lastRow)
                     End If
                     .RemoveRowsCalcOneVal = _cellTypes(220).Values(0)
                 End If
@@ -154,12 +154,12 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                     .StageVar = SpecParser.ReadFirstValue(0, _cellTypes(227).Values(0))
                     ReDim _factorsE(1)
                     Call CellWriter.ReadVariables(_cellTypes(227).Values(0), 0, 0, _dimensionSize, _factorsE)
-                    _markerStyle = 0
+                    _stageObservationCount = 0
                     If (_dimensionSize > 0) Then
                         .StageVar = _factorsE(1).Var.VarNo
                         .StageVarFormat = _factorsE(1).Var.Format
                         .StageVarDataType = _factorsE(1).Var.DataType
-                        _markerStyle = CellWriter.CountObservations(.StageVar, _lastRow)
+                        _stageObservationCount = CellWriter.CountObservations(.StageVar, _lastRow)
                     End If
                     ' Staged input replaces the row method read from cell 4. It becomes 7 when
                     ' stages come from a variable and 6 otherwise.
@@ -174,12 +174,12 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                     ReDim _factorsK(1)
                     Call CellWriter.ReadVariables(_cellTypes(242).Values(0), _
                     0, 0, _dimensionHeight, _factorsK)
-                    _bucketCount = 0
+                    _keepRowsCalcMultCount = 0
                     If (_dimensionHeight) > 0 Then
                         .KeepRowsCalcMultVar = _factorsK(1).Var.VarNo
                         .KeepRowsCalcMultVarFormat = _factorsK(1).Var.Format
                         .KeepRowsCalcMultVarDataType = _factorsK(1).Var.DataType
-                        _bucketCount = CellWriter.CountObservations(.KeepRowsCalcMultVar, _lastRow)
+                        _keepRowsCalcMultCount = CellWriter.CountObservations(.KeepRowsCalcMultVar, _lastRow)
                     End If
                     .KeepRowsCalcMultVal = _cellTypes(243).Values(0)
                     _baseTitle = StringTable.GetString(920577) & _cellTypes(242).Values(0) & StringTable.GetString(920592) & _cellTypes(243).Values(0)
@@ -189,12 +189,12 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                     ReDim _factorsL(1)
                     Call CellWriter.ReadVariables(_cellTypes(244).Values(0), _
                     0, 0, _dimensionDepth, _factorsL)
-                    _binCount = 0
+                    _removeRowsCalcMultCount = 0
                     If (_dimensionDepth) > 0 Then
                         .RemoveRowsCalcMultVar = _factorsL(1).Var.VarNo
                         .RemoveRowsCalcMultVarFormat = _factorsL(1).Var.Format
                         .RemoveRowsCalcMultVarDataType = _factorsL(1).Var.DataType
-                        _binCount = CellWriter.CountObservations(.RemoveRowsCalcMultVar, _lastRow)
+                        _removeRowsCalcMultCount = CellWriter.CountObservations(.RemoveRowsCalcMultVar, _lastRow)
                     End If
                     .RemoveRowsCalcMultVal = _cellTypes(245).Values(0)
                     _baseTitle = StringTable.GetString(920577) & _cellTypes(244).Values(0) & StringTable.GetString(920609) & _cellTypes(245).Values(0)
@@ -305,24 +305,24 @@ Partial Friend NotInheritable Class ChartLimitCalculator
             .LabelVar = SpecParser.ReadFirstValue(0, _cellTypes(2).Values(0))
             ReDim _factorsA(1)
             Call CellWriter.ReadVariables(_cellTypes(2).Values(0), 0, 0, _pivotIndex, _factorsA)
-            _reportLevel = 0
+            _maxObservationCount = 0
             If (_pivotIndex > 0) Then
                 .LabelVar = _factorsA(1).Var.VarNo
                 .LabelVarFormat = _factorsA(1).Var.Format
                 .LabelVarDataType = _factorsA(1).Var.DataType
-                _reportLevel = CellWriter.CountObservations(.LabelVar, _lastRow)
+                _maxObservationCount = CellWriter.CountObservations(.LabelVar, _lastRow)
             End If
 
             ' for point label variable
             .PointLabelVar = SpecParser.ReadFirstValue(0, _cellTypes(228).Values(0))
             ReDim _factorsD(1)
             Call CellWriter.ReadVariables(_cellTypes(228).Values(0), 0, 0, _dimensionCount, _factorsD)
-            _lineStyle = 0
+            _pointLabelObservationCount = 0
             If (_dimensionCount > 0) Then
                 .PointLabelVar = _factorsD(1).Var.VarNo
                 .PointLabelVarFormat = _factorsD(1).Var.Format
                 .PointLabelVarDataType = _factorsD(1).Var.DataType
-                _lineStyle = CellWriter.CountObservations(.PointLabelVar, _lastRow)
+                _pointLabelObservationCount = CellWriter.CountObservations(.PointLabelVar, _lastRow)
             End If
 
             ' 2. Variable(s)
@@ -388,11 +388,11 @@ Partial Friend NotInheritable Class ChartLimitCalculator
             _extraLabelsB(0) = ""
             ReDim _valueEntries(_labelIndex)
             _rowsPerPage = 0
-            _rowCount = 0
+            _listEveryVariableName = 0
             ' One pass computes three things: _rowsPerPage as the largest variable number,
-            ' _rowCount = 1 when any two neighbouring selected variables are more than one number
-            ' apart, and _reportLevel as the largest observation count. For example, variables 3,
-            ' 4, 5 leave _rowCount at 0, while 3 and 7 set it to 1.
+            ' _listEveryVariableName = 1 when any two neighbouring selected variables are more than one number
+            ' apart, and _maxObservationCount as the largest observation count. For example, variables 3,
+            ' 4, 5 leave _listEveryVariableName at 0, while 3 and 7 set it to 1.
             For _seriesCount = 1 To _labelIndex
                 _extraLabelsA(_seriesCount) = ColumnWriter.FormatFactor(_factorsO(_seriesCount), _plotLevel, 0)
                 _valueEntries(_seriesCount) = _factorsO(_seriesCount).Var
@@ -401,11 +401,11 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                 End If
                 If (_seriesCount <= .NumVars) And (_seriesCount > 1) Then
                     If (Math.Abs(_factorsO(_seriesCount).Var.VarNo - _factorsO(_seriesCount - 1).Var.VarNo) > 1) Then
-                        _rowCount = 1
+                        _listEveryVariableName = 1
                     End If
                 End If
                 _printCopies = CellWriter.CountObservations(_factorsO(_seriesCount).Var.VarNo, _lastRow)
-                If _printCopies > _reportLevel Then _reportLevel = _printCopies
+                If _printCopies > _maxObservationCount Then _maxObservationCount = _printCopies
                 ProgressReporter.DoEvents()
             Next _seriesCount
 
@@ -414,21 +414,21 @@ Partial Friend NotInheritable Class ChartLimitCalculator
             ' size.
             If (.InputType = 0) Then
                 If (.SubgroupType = 0) Then
-                    _reportLevel = CellWriter.CountObservations(.SubgroupVar, _lastRow)
+                    _maxObservationCount = CellWriter.CountObservations(.SubgroupVar, _lastRow)
                 Else
-                    _reportLevel = CellWriter.CountObservations(.RespVar, _lastRow)
+                    _maxObservationCount = CellWriter.CountObservations(.RespVar, _lastRow)
                 End If
             End If
 
             ' From here _lastRow is the number of data rows, not the sheet count, and it becomes
             ' NumRows.
-            _lastRow = _reportLevel
-            If (.NumVars = 1) Then _rowCount = 1
+            _lastRow = _maxObservationCount
+            If (.NumVars = 1) Then _listEveryVariableName = 1
             ' A contiguous block of several variables is titled as first-separator-last, e.g.
             ' variables 3 to 5 give the names of 3 and 5. A single variable or a non-contiguous
             ' selection lists every name with a separator between them.
             If (.InputType = 1) Then
-                If (_rowCount = 1) Then
+                If (_listEveryVariableName = 1) Then
                     For _seriesCount = 1 To .NumVars
                         _extraTitle = _extraTitle & _factorsO(_seriesCount).VarName
                         If (_seriesCount < .NumVars) Then
@@ -459,7 +459,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
             ReportPrinter.ResetDocument(_heType)
             PrepareReportLayout()
             SetReportTitles()
-            _decimalPlaces = 1
+            _buildPass = 1
             BuildChartData()
             ' A non-empty message from BuildChartData skips the first report and the whole second
             ' pass and goes straight to the message box.
@@ -484,12 +484,12 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                     ReDim _factorsG(1)
                     Call CellWriter.ReadVariables(_cellTypes(221).Values(0), _
                     0, 0, _dimensionOffset, _factorsG)
-                    _sampleCount = 0
+                    _keepRowsCalcOneCount = 0
                     If (_dimensionOffset) > 0 Then
                         .KeepRowsCalcOneVar = _factorsG(1).Var.VarNo
                         .KeepRowsCalcOneVarFormat = _factorsG(1).Var.Format
                         .KeepRowsCalcOneVarDataType = _factorsG(1).Var.DataType
-                        _sampleCount = CellWriter.CountObservations(.KeepRowsCalcOneVar, _lastRow)
+                        _keepRowsCalcOneCount = CellWriter.CountObservations(.KeepRowsCalcOneVar, _lastRow)
                     End If
                     .KeepRowsCalcOneVal = _cellTypes(222).Values(0)
                 End If
@@ -498,12 +498,12 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                     ReDim _factorsH(1)
                     Call CellWriter.ReadVariables(_cellTypes(223).Values(0), _
                     0, 0, _dimensionStep, _factorsH)
-                    _groupCount2 = 0
+                    _removeRowsCalcOneCount = 0
                     If (_dimensionStep) > 0 Then
                         .RemoveRowsCalcOneVar = _factorsH(1).Var.VarNo
                         .RemoveRowsCalcOneVarFormat = _factorsH(1).Var.Format
                         .RemoveRowsCalcOneVarDataType = _factorsH(1).Var.DataType
-                        _groupCount2 = CellWriter.CountObservations(.RemoveRowsCalcOneVar, _lastRow)
+                        _removeRowsCalcOneCount = CellWriter.CountObservations(.RemoveRowsCalcOneVar, _lastRow)
                     End If
                     .RemoveRowsCalcOneVal = _cellTypes(224).Values(0)
                 End If
@@ -538,12 +538,12 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                     .StageVar = SpecParser.ReadFirstValue(0, _cellTypes(227).Values(0))
                     ReDim _factorsE(1)
                     Call CellWriter.ReadVariables(_cellTypes(227).Values(0), 0, 0, _dimensionSize, _factorsE)
-                    _markerStyle = 0
+                    _stageObservationCount = 0
                     If (_dimensionSize > 0) Then
                         .StageVar = _factorsE(1).Var.VarNo
                         .StageVarFormat = _factorsE(1).Var.Format
                         .StageVarDataType = _factorsE(1).Var.DataType
-                        _markerStyle = CellWriter.CountObservations(.StageVar, _lastRow)
+                        _stageObservationCount = CellWriter.CountObservations(.StageVar, _lastRow)
                     End If
                     .CalcRows.Method = 7
                 Else
@@ -555,12 +555,12 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                     ReDim _factorsK(1)
                     Call CellWriter.ReadVariables(_cellTypes(247).Values(0), _
                     0, 0, _dimensionHeight, _factorsK)
-                    _bucketCount = 0
+                    _keepRowsCalcMultCount = 0
                     If (_dimensionHeight) > 0 Then
                         .KeepRowsCalcMultVar = _factorsK(1).Var.VarNo
                         .KeepRowsCalcMultVarFormat = _factorsK(1).Var.Format
                         .KeepRowsCalcMultVarDataType = _factorsK(1).Var.DataType
-                        _bucketCount = CellWriter.CountObservations(.KeepRowsCalcMultVar, _lastRow)
+                        _keepRowsCalcMultCount = CellWriter.CountObservations(.KeepRowsCalcMultVar, _lastRow)
                     End If
                     .KeepRowsCalcMultVal = _cellTypes(248).Values(0)
                     _baseTitle = StringTable.GetString(920577) & _cellTypes(247).Values(0) & StringTable.GetString(920592) & _cellTypes(248).Values(0)
@@ -570,12 +570,12 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                     ReDim _factorsL(1)
                     Call CellWriter.ReadVariables(_cellTypes(249).Values(0), _
                     0, 0, _dimensionDepth, _factorsL)
-                    _binCount = 0
+                    _removeRowsCalcMultCount = 0
                     If (_dimensionDepth) > 0 Then
                         .RemoveRowsCalcMultVar = _factorsL(1).Var.VarNo
                         .RemoveRowsCalcMultVarFormat = _factorsL(1).Var.Format
                         .RemoveRowsCalcMultVarDataType = _factorsL(1).Var.DataType
-                        _binCount = CellWriter.CountObservations(.RemoveRowsCalcMultVar, _lastRow)
+                        _removeRowsCalcMultCount = CellWriter.CountObservations(.RemoveRowsCalcMultVar, _lastRow)
                     End If
                     .RemoveRowsCalcMultVal = _cellTypes(250).Values(0)
                     _baseTitle = StringTable.GetString(920577) & _cellTypes(249).Values(0) & StringTable.GetString(920609) & _cellTypes(250).Values(0)
@@ -583,12 +583,12 @@ Partial Friend NotInheritable Class ChartLimitCalculator
             End If
 
             ' The second pass always uses a fixed mean setting of 1, sort order 1, chart mode 3
-            ' and two decimal places, whatever the options said. UpdateXbarValues must run after
+            ' and build pass 2, whatever the options said. UpdateXbarValues must run after
             ' BuildChartData and before BuildReport so the report prints the updated values.
             .FixedMeanInt = 1
             _sortOrder = 1
             _chartMode = 3
-            _decimalPlaces = 2
+            _buildPass = 2
             BuildChartData()
             If (Len(_errorMessage) > 0) Then GoTo L4
             UpdateXbarValues()

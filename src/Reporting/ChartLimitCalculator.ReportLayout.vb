@@ -95,9 +95,9 @@ Namespace Reporting
 			' width of 8.
 			ReportSettings.PageLayout.OutputWidth = 3 + Parameters.NumExceptions
 
-			_copyCount = 0
+			_exceptionCount = 0
 			If Parameters.NumExceptions = 0 Then
-				If _copyCount = 0 Then
+				If _exceptionCount = 0 Then
 					_heType.TitleRuler = _rulers(6)
 					ReportPrinter.WriteTitleBlock(_heType)
 					ProgressReporter.DoEvents()
@@ -120,9 +120,9 @@ Namespace Reporting
 						' A subgroup counts as an exception when either its mean-run or its
 						' range-run flag is nonzero.
 						If Subgroups(SubgroupIndex).Xruns <> 0 Or Subgroups(SubgroupIndex).Rruns <> 0 Then 'Record is an exception
-							' Headers are written only when _copyCount is zero, which happens at
+							' Headers are written only when _exceptionCount is zero, which happens at
 							' the first exception and again after each page break.
-							If _copyCount = 0 Then
+							If _exceptionCount = 0 Then
 								_heType.TitleRuler = _rulers(6)
 								ReportPrinter.WriteTitleBlock(_heType)
 								ProgressReporter.DoEvents()
@@ -141,7 +141,7 @@ Namespace Reporting
 								ReportPrinter.WriteRow(StringTable.GetString(83639), 0, StringTable.GetString(204463), 0, _title, 0, StringTable.GetString(141346), 0, StringTable.GetString(879240), 0, _heType)
 								ReportPrinter.ApplyFormatting(_heType, 0, 0)
 							End If
-							_copyCount = _copyCount + 1
+							_exceptionCount = _exceptionCount + 1
 							_cellValues = New Object(6) {}
 							_cellValues(1) = Subgroups(SubgroupIndex).Row
 							_cellValues(2) = Subgroups(SubgroupIndex).xbar
@@ -165,10 +165,10 @@ Namespace Reporting
 							                     _cellValues(5), 0, _heType)
 						End If
 						' This runs for every subgroup in the segment, not only for exceptions.
-						' Resetting _copyCount makes the next exception write the title and column
+						' Resetting _exceptionCount makes the next exception write the title and column
 						' headers again after the page break.
-						If _copyCount = ReportSettings.PageLayout.PageLimit Or SubgroupIndex = Parameters.obscount Then 'check to see if N/cutoff has been reached or if this is last observation
-							_copyCount = 0 'reset exceptioncount
+						If _exceptionCount = ReportSettings.PageLayout.PageLimit Or SubgroupIndex = Parameters.obscount Then 'check to see if N/cutoff has been reached or if this is last observation
+							_exceptionCount = 0 'reset exceptioncount
 							ReportPrinter.InsertPageBreakIfNeeded(_heType)
 						End If
 					End If 'Segment

@@ -18,15 +18,15 @@ Namespace Reporting
 		Private AdjustedMeanRatio As Double
 		Private _sampleSize As Integer
 		Private CenterLine As Double
-		Private _groupIndex As Integer
+		Private _pastFirstValue As Integer
 		Private _targetValue As Double
 		Private _stepSize As Double
 		Private _offsetX As Double
 		Private _offsetY As Double
 		Private _scaleFactor As Double
 		Private _labelNames() As String
-		Private _rowCount As Integer
-		Private _columnCount As Integer
+		Private _listEveryVariableName As Integer
+		Private _subgroupValueCount As Integer
 		Private _thresholdLow As Double
 		Private _thresholdHigh As Double
 		Private _baseline As Double
@@ -93,10 +93,10 @@ Namespace Reporting
 		Private _iterationCount As Integer
 		Private SubgroupIndex As Integer
 
-		Private _pageNumber As Integer
-		Private _copyCount As Integer
+		Private _subgroupNumber As Integer
+		Private _exceptionCount As Integer
 		Private _pixelWidth As Double
-		Private _pixelHeight As Double
+		Private _previousMean As Double
 
 		''' <summary>
 		''' Each of these is a separate array and stays Nothing until it is ReDim'd. Sizing one does
@@ -119,7 +119,7 @@ Namespace Reporting
 
 		Private _inputScale As Double
 		Private _outputScale As Double
-		Private _decimalPlaces As Integer
+		Private _buildPass As Integer
 
 		Private _sampleValues() As Double
 		Private _weightValues() As Double
@@ -138,14 +138,14 @@ Namespace Reporting
 
 		Private _lastRow As Integer
 
-		Private _pageMargin As Double
+		Private _meanMovingRange As Double
 		Private _printCopies As Integer
 		Private _matPrintType As MatrixPrinter.MatPrintType
-		Private _reportLevel As Integer
-		Private _reportIndex As Integer
+		Private _maxObservationCount As Integer
+		Private _responseObservationCount As Integer
 		Private _chartType As Integer
-		Private _lineStyle As Integer
-		Private _markerStyle As Integer
+		Private _pointLabelObservationCount As Integer
+		Private _stageObservationCount As Integer
 		Private _fillStyle As Integer
 
 		Private _columnHeaders() As String
@@ -153,12 +153,12 @@ Namespace Reporting
 		Private _selectedName As String
 		Private _lowerLimit As Double
 		Private _maxScale As Double
-		Private _sampleCount As Integer
-		Private _groupCount2 As Integer
+		Private _keepRowsCalcOneCount As Integer
+		Private _removeRowsCalcOneCount As Integer
 		Private _levelCount As Integer
 		Private _cellCount As Integer
-		Private _bucketCount As Integer
-		Private _binCount As Integer
+		Private _keepRowsCalcMultCount As Integer
+		Private _removeRowsCalcMultCount As Integer
 
 		Private _slotCount As Integer
 		Private _phaseCount As Integer
@@ -240,7 +240,7 @@ Namespace Reporting
 		Private _gridValues(,) As Object
 
 		Private _flagArray() As Boolean
-		Private _gridRows As Integer
+		Private _movingRangeCount As Integer
 
 		Private _upperBound As Double
 		Private MaxUpperRange As Double
@@ -268,7 +268,7 @@ Namespace Reporting
 		Private _rowLabel As String
 		Private _chartTitle As String
 
-		Private _decayRate As Double
+		Private _movingRangeSum As Double
 		Private _labels() As String
 		''' <summary>
 		''' This array holds 16 elements, indices 0 through 15. Its structure elements start
@@ -277,7 +277,7 @@ Namespace Reporting
 		Private _rulers(15) As ReportTypes.RulerType
 		Private _rulerCount As Integer
 		Private _tickCount As Integer
-		Private _tickSpacing As Double
+		Private _deviation As Double
 
 		Private _tickValues() As Double
 		Private MeanMatrix(,) As Double
@@ -333,7 +333,7 @@ Namespace Reporting
 		Private _plotBins() As Integer
 		Private _plotLimit As Double
 		Private _chartMode As Integer
-		Private _plotGap As Double
+		Private _subgroupMean As Double
 		Private _plotLevel As Integer
 		Private _factorsO() As Factors.FactorType
 		Private _varInfo As ImportModels.VarInfoType
