@@ -40,15 +40,15 @@ Namespace FENBEFEN
             Cursor.Current = Cursors.WaitCursor
 
             ReportSettings.RulerCounter = 0
-            _pageIndex = 0
+            _anySectionShown = 0
 
-            ' Records 268 to 271 fill _sampleSizes; _pageIndex becomes 1 if any of them is nonzero
+            ' Records 268 to 271 fill _sectionSwitches; _anySectionShown becomes 1 if any of them is nonzero
             ' and stays 0 if all are zero.
             For optionIndex = 0 To 3
                 optionValue = CInt(Records(optionIndex + 268).ParagraphValues(0))
-                _sampleSizes(optionIndex) = optionValue
+                _sectionSwitches(optionIndex) = optionValue
                 If optionValue <> 0 Then
-                    _pageIndex = 1
+                    _anySectionShown = 1
                 End If
             Next
 

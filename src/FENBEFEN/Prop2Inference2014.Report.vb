@@ -118,21 +118,21 @@ Partial Public NotInheritable Class Prop2Inference2014
     Private Sub WriteSectionHeaders()
         Dim i As Integer
 
-        If _pageIndex <> 0 Then
-            ' Decimal places are reset to zero before the rows, which receive this value in turn.
-            _decimalPlaces = 0
+        If _anySectionShown <> 0 Then
+            ' The picture count is reset to zero before the rows, which receive this value in turn.
+            _pictureCount = 0
             For i = 0 To 3
-                ' The Integer is converted to Boolean here, so any nonzero sample size writes that
+                ' The Integer is converted to Boolean here, so any nonzero switch writes that
                 ' section, and a zero skips it. Indices 0 to 3 match the four cases in
                 ' WriteSectionRow.
-                If _sampleSizes(i) Then
+                If _sectionSwitches(i) Then
                     Call WriteSectionRow(i)
                 End If
             Next i
 
             _heModel.PictureSizeFlag = 0
             _heModel.FirstSectionTitle = 1
-            Call Reporting.ReportPrinter.WritePictureSection(_decimalPlaces, Reporting.StringTable.GetString(796367), _
+            Call Reporting.ReportPrinter.WritePictureSection(_pictureCount, Reporting.StringTable.GetString(796367), _
                   _crossTab.SectionAddLong, 10, 11, 4, _
                   _groupNames, _rulerIndex, _labels, _rulers, _sectionLists, _heModel)
         End If
@@ -162,26 +162,26 @@ Partial Public NotInheritable Class Prop2Inference2014
                 ' Each section reads two adjacent records at the final write: 273 and 274 here,
                 ' then 277/278, 279/280 and 281/282. Only values 0 to 3 of i set these indices and
                 ' fill mat.
-                _pageCount = 273
-                _firstSampleSize = _pageCount + 1
+                _plotSettingsRecord = 273
+                _editInteractiveRecord = _plotSettingsRecord + 1
             Case 1
                 Call FillBasePercentages(mat, LValue, LeftVal, RightVal, False)
                 LStr = Reporting.StringTable.GetString(1187936) & Profile.Group1Name
                 TitleToUse = Reporting.StringTable.GetString(1187975) & Profile.Group1Name
-                _pageCount = 277
-                _firstSampleSize = _pageCount + 1
+                _plotSettingsRecord = 277
+                _editInteractiveRecord = _plotSettingsRecord + 1
             Case 2
                 Call WriteProportionOutput(mat, LValue, LeftVal, RightVal, False)
                 LStr = Reporting.StringTable.GetString(1187936) & Profile.Group2Name
                 TitleToUse = Reporting.StringTable.GetString(1187975) & Profile.Group2Name
-                _pageCount = 279
-                _firstSampleSize = _pageCount + 1
+                _plotSettingsRecord = 279
+                _editInteractiveRecord = _plotSettingsRecord + 1
             Case 3
                 Call FillTotalPercentages(mat, LValue, LeftVal, RightVal, False)
                 LStr = Reporting.StringTable.GetString(947762)
                 TitleToUse = Reporting.StringTable.GetString(945732)
-                _pageCount = 281
-                _firstSampleSize = _pageCount + 1
+                _plotSettingsRecord = 281
+                _editInteractiveRecord = _plotSettingsRecord + 1
         End Select
 
         upperLine = Profile.Group1Name
@@ -208,7 +208,7 @@ Partial Public NotInheritable Class Prop2Inference2014
 
         Call Reporting.ReportWriter4.WritePlotSection(Enums._FormType.Prop2Inference, _
                   Reporting.ReportWriter4.FormOption.None, 4, _
-                  cvLoc, _decimalPlaces, _groupNames, Records(_pageCount).ParagraphValues(0), Records(_firstSampleSize).ParagraphValues(0), _panelForm, _isTwoTailed)
+                  cvLoc, _pictureCount, _groupNames, Records(_plotSettingsRecord).ParagraphValues(0), Records(_editInteractiveRecord).ParagraphValues(0), _panelForm, _isTwoTailed)
 
     End Sub
 

@@ -30,19 +30,19 @@ Partial Public NotInheritable Class Prop2Inference2014
     Private _significanceLevel As Double
     Private _resultData As ReportTypes.AxisSettingsType
     ''' <summary>
-    ''' Upper bound 4 gives five slots, indices 0 through 4, matching _sampleSizes.
+    ''' Upper bound 4 gives five slots, indices 0 through 4, matching _sectionSwitches.
     ''' </summary>
     Private _groupNames(4) As String
     Private _cellSuffix As String = StringTable.GetString(29085)
-    Private _decimalPlaces As Integer
+    Private _pictureCount As Integer
     ''' <summary>
     ''' The test starts two-tailed unless this is changed.
     ''' </summary>
     Private _isTwoTailed As Boolean = True
-    Private _pageIndex As Integer
-    Private _pageCount As Integer
-    Private _firstSampleSize As Integer
-    Private _sampleSizes(4) As Integer
+    Private _anySectionShown As Integer
+    Private _plotSettingsRecord As Integer
+    Private _editInteractiveRecord As Integer
+    Private _sectionSwitches(4) As Integer
     Private _selectedIndex As Integer
 
 End Class
