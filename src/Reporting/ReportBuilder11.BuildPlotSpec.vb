@@ -136,7 +136,7 @@ Partial Friend NotInheritable Class ReportBuilder11
         ' This is cleared before any ComputePrediction call in the loop below.
         _regressionResult.DfBetasFlag = 0
         ' This is the missing-value sentinel, used here as "no previous row yet" for plot type 1.
-        _intervalWidth = -1.7E+308
+        _previousPredicted = -1.7E+308
         For I = 1 To Pr.NumRows
             ' Yields to the UI every 1000 rows so long fits do not freeze the form.
             If I Mod 1000 = 0 Then
@@ -152,10 +152,10 @@ Partial Friend NotInheritable Class ReportBuilder11
                         ' This plots each predicted value against the previous used row's value.
                         ' The first row, and any row right after a missing one, has no predecessor
                         ' and is skipped.
-                        If _intervalWidth <> -1.7E+308 And _currentRecord.Pred.pry <> -1.7E+308 Then
+                        If _previousPredicted <> -1.7E+308 And _currentRecord.Pred.pry <> -1.7E+308 Then
                             Q = Q + 1
                             XData(Q).Y = _currentRecord.Pred.pry
-                            XData(Q).X = _intervalWidth
+                            XData(Q).X = _previousPredicted
                             XData(Q).Group = 1
                             XData(Q).W = 1.0#
                             XData(Q).F = 1.0#
@@ -163,7 +163,7 @@ Partial Friend NotInheritable Class ReportBuilder11
                         End If
                         ' Updated even when no point was added, so a missing value breaks the
                         ' chain for the next row.
-                        _intervalWidth = _currentRecord.Pred.pry
+                        _previousPredicted = _currentRecord.Pred.pry
                     Case 2
                         Q = Q + 1
                         XData(Q).Y = _currentRecord.Pred.pry
@@ -173,8 +173,8 @@ Partial Friend NotInheritable Class ReportBuilder11
                         XData(Q).F = 1.0#
                         XData(Q).Text = Rw.ToString
                     Case 3
-                        ' Only rows whose cd is above _axisLength are plotted.
-                        If _currentRecord.Pred.cd > _axisLength Then
+                        ' Only rows whose cd is above _cooksDistanceCutoff are plotted.
+                        If _currentRecord.Pred.cd > _cooksDistanceCutoff Then
                             Q = Q + 1
                             XData(Q).Y = _currentRecord.Pred.RStudent
                             XData(Q).X = _currentRecord.Pred.cd
@@ -200,7 +200,7 @@ Partial Friend NotInheritable Class ReportBuilder11
                         XData(Q).F = 1.0#
                         XData(Q).Text = Rw.ToString
                     Case 6
-                        If _currentRecord.Pred.cd > _axisLength Then
+                        If _currentRecord.Pred.cd > _cooksDistanceCutoff Then
                             Q = Q + 1
                             XData(Q).Y = _currentRecord.Pred.RStudent
                             XData(Q).X = _currentRecord.X.Xd(TmpNum)

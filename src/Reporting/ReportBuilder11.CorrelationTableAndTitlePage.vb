@@ -13,15 +13,15 @@ Namespace Reporting
             ' Mode 1 takes Nax rows of correlation eigenvalues; any other mode takes Nax + 1 rows
             ' of cross-products eigenvalues.
             If _analysisMode = 1 Then
-                _fontSize = _regressionResult.Nax
+                _matrixRows = _regressionResult.Nax
                 _matrixPrint.SectionTitle = StringTable.GetString(862864)
                 ReportPrinter.AddSectionEntry(86, 73, _sectionIndex, _sections)
             Else
                 _matrixPrint.SectionTitle = _labels2(160)
                 ReportPrinter.AddSectionEntry(87, 160, _sectionIndex, _sections)
-                _fontSize = _regressionResult.Nax + 1
+                _matrixRows = _regressionResult.Nax + 1
             End If
-            _matrixPrint.NumRows = _fontSize
+            _matrixPrint.NumRows = _matrixRows
             _matrixPrint.Dbl = _zeroIndex
             _matrixPrint.NumColumns = 4
             _matrixPrint.MaxRows = ReportSettings.PageLayout.PageLimit
@@ -49,23 +49,23 @@ Namespace Reporting
             _columnLabels(2) = StringTable.GetString(804509)
             _columnLabels(3) = StringTable.GetString(804509)
             _columnLabels(4) = StringTable.GetString(131302)
-            ReDim _indexLabels(_fontSize)
-            ReDim _outputTable(_fontSize, 4)
-            _maxWidth = 0
+            ReDim _indexLabels(_matrixRows)
+            ReDim _outputTable(_matrixRows, 4)
+            _eigenvalueSum = 0
             ' This first pass totals the eigenvalues so each row's percent is of the whole, e.g. 3
             ' and 1 give 75 and 25, cumulative 75 then 100.
-            For _rowIndex = 1 To _fontSize
+            For _rowIndex = 1 To _matrixRows
                 If _analysisMode = 1 Then
-                    _maxWidth += _regressionResult.Mat.CorrEv(_rowIndex)
+                    _eigenvalueSum += _regressionResult.Mat.CorrEv(_rowIndex)
                 Else
-                    _maxWidth += _regressionResult.Mat.AxxEv(_rowIndex)
+                    _eigenvalueSum += _regressionResult.Mat.AxxEv(_rowIndex)
                 End If
             Next
             _cumulativePercent = 0
             ' _intercept tracks the largest condition number, starting at 1 so the footnote choice
             ' never sees a value below 1.
             _intercept = 1
-            For _rowIndex = 1 To _fontSize
+            For _rowIndex = 1 To _matrixRows
                 _indexLabels(_rowIndex) = Format(_rowIndex, "")
                 If _analysisMode = 1 Then
                     _outputTable(_rowIndex, 1) = _regressionResult.Mat.CorrEv(_rowIndex)
@@ -74,8 +74,8 @@ Namespace Reporting
                 End If
                 ' When the eigenvalues sum to zero or less, the percent and cumulative columns are
                 ' left at the zero that ReDim filled in.
-                If _maxWidth > 0 Then
-                    _outputTable(_rowIndex, 2) = _outputTable(_rowIndex, 1) / _maxWidth * 100
+                If _eigenvalueSum > 0 Then
+                    _outputTable(_rowIndex, 2) = _outputTable(_rowIndex, 1) / _eigenvalueSum * 100
                     _cumulativePercent += _outputTable(_rowIndex, 2)
                     _outputTable(_rowIndex, 3) = _cumulativePercent
                 End If

@@ -60,8 +60,8 @@ Namespace Reporting
 				For _columnIndex = 1 To _regressionResult.NAX
 					' Entries in df are shifted by one when the model has an intercept (NoInt =
 					' 0). The search finds whether any selected column belongs to this term.
-					_colorIndex = _regressionResult.i(_columnIndex) + (1 - _regressionResult.Mdl.NoInt)
-					If (_regressionResult.Mdl.df(_colorIndex).Term = _rowIndex) Then
+					_coefficientIndex = _regressionResult.i(_columnIndex) + (1 - _regressionResult.Mdl.NoInt)
+					If (_regressionResult.Mdl.df(_coefficientIndex).Term = _rowIndex) Then
 						_termFound = 1
 						Exit For
 					End If
@@ -85,47 +85,47 @@ Namespace Reporting
 					' A term's sum of squares is the model sum of squares less what remains when
 					' the term is dropped. For example, SSModel 50, term R2 0.3 and SST 100 give
 					' 50 - 30 = 20.
-					_offsetX = _regressionResult.SSModel - _regressionResult.Mdl.Terms(_rowIndex).R2 * _regressionResult.SST
+					_termSumOfSquares = _regressionResult.SSModel - _regressionResult.Mdl.Terms(_rowIndex).R2 * _regressionResult.SST
 					' Rounding can leave the difference slightly negative, so it is floored at
 					' zero.
-					If (_offsetX < 0) Then
-						_offsetX = 0
+					If (_termSumOfSquares < 0) Then
+						_termSumOfSquares = 0
 					End If
 					If (_regressionResult.SSTotal > 0) Then
 						' The R-squared column is the term's share of SSTotal. A zero total gives
 						' 0 instead of dividing by zero.
-						_meanSquare = _offsetX / _regressionResult.SSTotal
+						_meanSquare = _termSumOfSquares / _regressionResult.SSTotal
 					Else
 						_meanSquare = 0
 					End If
-					_minimumX = _regressionResult.Mdl.Terms(_rowIndex).NumDF
-					_coefficient = _offsetX / _minimumX
+					_termDf = _regressionResult.Mdl.Terms(_rowIndex).NumDF
+					_termMeanSquare = _termSumOfSquares / _termDf
 					If (_regressionResult.MSError > 0) Then
-						_marginSize = _coefficient / _regressionResult.MSError
-						_originY = 1 - NormalDistribution.FCdf(_marginSize, _minimumX, _regressionResult.DFe)
+						_fRatio = _termMeanSquare / _regressionResult.MSError
+						_fProbability = 1 - NormalDistribution.FCdf(_fRatio, _termDf, _regressionResult.DFe)
 						If (_regressionResult.DFe > 0) Then
-							Me._criticalValue = NormalDistribution.InverseFDistribution(1 - _regressionResult.AlphaTests, _minimumX, _regressionResult.DFe)
+							Me._criticalValue = NormalDistribution.InverseFDistribution(1 - _regressionResult.AlphaTests, _termDf, _regressionResult.DFe)
 							' Power is the chance that a noncentral F exceeds the critical value,
 							' with noncentrality df times F. For example, F 4 on 2 df gives
 							' noncentrality 8.
-							Me.BetaValue = 1 - NormalDistribution.NoncentralFDistribution(_criticalValue, _minimumX, _regressionResult.DFe, _minimumX * _marginSize)
+							Me.BetaValue = 1 - NormalDistribution.NoncentralFDistribution(_criticalValue, _termDf, _regressionResult.DFe, _termDf * _fRatio)
 						End If
 					Else
 						' With no error mean square, F, probability and power all take the
 						' -1.7E+308 sentinel, the same value tested against FRatio above.
-						_marginSize = -1.7E+308
-						_originY = -1.7E+308
+						_fRatio = -1.7E+308
+						_fProbability = -1.7E+308
 						BetaValue = -1.7E+308
 					End If
 					' Index 0 stays empty, matching the seven columns passed to WriteCellRow.
 					_rowValues = New Object(8) {}
 					_rowValues(1) = _regressionResult.Mdl.Terms(_rowIndex).NameCase
-					_rowValues(2) = _minimumX
+					_rowValues(2) = _termDf
 					_rowValues(3) = ValueFormatter.FormatValue(_meanSquare, _regressionResult.Fmt(2))
-					_rowValues(4) = ValueFormatter.FormatValue(_offsetX, _regressionResult.Fmt(6))
-					_rowValues(5) = ValueFormatter.FormatValue(_coefficient, _regressionResult.Fmt(6))
-					_rowValues(6) = ValueFormatter.FormatValue(_marginSize, _regressionResult.Fmt(12))
-					_rowValues(7) = ValueFormatter.FormatValue(_originY, _regressionResult.Fmt(8))
+					_rowValues(4) = ValueFormatter.FormatValue(_termSumOfSquares, _regressionResult.Fmt(6))
+					_rowValues(5) = ValueFormatter.FormatValue(_termMeanSquare, _regressionResult.Fmt(6))
+					_rowValues(6) = ValueFormatter.FormatValue(_fRatio, _regressionResult.Fmt(12))
+					_rowValues(7) = ValueFormatter.FormatValue(_fProbability, _regressionResult.Fmt(8))
 					ReportPrinter.WriteCellRow(7, _regressionResult.SkipChars, _rowValues, _zeroIndex, _header)
 					_lineCount = _lineCount + 1
 					If (ReportSettings.PageLayout.CurrentPage > ReportSettings.PageLayout.PageLimit) Then

@@ -21,22 +21,22 @@ Namespace Reporting
             _regressionResult.NP = _regressionResult.N - _regressionResult.P
             _regressionResult.NP1 = _regressionResult.N - _regressionResult.P - 1
 
-            _axisScale = 0
-            _gapWidth = 0
+            _residualSquareSum = 0
+            _residualDifferenceSquareSum = 0
 
             If _regressionResult.N > 0 Then
                 ' With P=4 and N=100 these cutoffs are 0.08, 0.12 and 0.4. The fixed value 2.5
                 ' does not depend on N.
-                _tickInterval = 2 * _regressionResult.P / _regressionResult.N
-                _residualSum = 2.5
-                _meanValue = 3 * _regressionResult.P / _regressionResult.N
-                _scaleFactor = 2 * Sqrt(1 * _regressionResult.P / _regressionResult.N)
+                _leverageCutoff = 2 * _regressionResult.P / _regressionResult.N
+                _residualCutoff = 2.5
+                _highLeverageCutoff = 3 * _regressionResult.P / _regressionResult.N
+                _dfFitsCutoff = 2 * Sqrt(1 * _regressionResult.P / _regressionResult.N)
             Else
                 ' When N is zero the ratios cannot be formed, so every cutoff is set to 100.
-                _tickInterval = 100
-                _residualSum = 100
-                _meanValue = 100
-                _scaleFactor = 100
+                _leverageCutoff = 100
+                _residualCutoff = 100
+                _highLeverageCutoff = 100
+                _dfFitsCutoff = 100
             End If
 
             _regressionResult.Press = 0
@@ -44,7 +44,7 @@ Namespace Reporting
             _regressionResult.SumAbsResid = 0
             ' -1.7E+308 is the missing code. Starting the previous residual there means the first
             ' row that qualifies adds no squared difference to the Durbin-Watson numerator.
-            _lowerLimit = -1.7E+308
+            _previousResidual = -1.7E+308
 
             If _gridCells(230).Values(0) > 0 Then
                 _regressionResult.DfBetasFlag = 1
@@ -147,18 +147,18 @@ Namespace Reporting
                     ' Rows with leverage near zero or at or above 1 are left out of both PRESS and
                     ' the Durbin-Watson sums.
                     If _currentRecord.Pred.Leverage > ReportSettings.Epsilon And _currentRecord.Pred.Leverage < 1 Then
-                        _scaleOffset = _currentRecord.Pred.PressResid
+                        _pressResidual = _currentRecord.Pred.PressResid
                         _regressionResult.PressAbs = _regressionResult.PressAbs + Abs(_currentRecord.Pred.PressResid)
                         _regressionResult.Press = _regressionResult.Press + Math.Pow(_currentRecord.Pred.PressResid, 2)
-                        _axisScale = _axisScale + Math.Pow(_currentRecord.Pred.Resid, 2)
+                        _residualSquareSum = _residualSquareSum + Math.Pow(_currentRecord.Pred.Resid, 2)
 
-                        If _lowerLimit <> -1.7E+308 Then
+                        If _previousResidual <> -1.7E+308 Then
                             ' The residuals 1, -1, 2 give a numerator of 4+9=13 and a denominator
                             ' of 1+1+4=6, so DW is about 2.17.
-                            _gapWidth = _gapWidth + Math.Pow(_currentRecord.Pred.Resid - _lowerLimit, 2)
+                            _residualDifferenceSquareSum = _residualDifferenceSquareSum + Math.Pow(_currentRecord.Pred.Resid - _previousResidual, 2)
                         End If
 
-                        _lowerLimit = _currentRecord.Pred.Resid
+                        _previousResidual = _currentRecord.Pred.Resid
 
                     End If
 
@@ -220,13 +220,13 @@ Namespace Reporting
                                     ' written only when there is an intercept. Subtracting NoInt
                                     ' keeps the first value at FCol.
                                     For _columnIndex = _regressionResult.Mdl.NoInt To _regressionResult.NAX
-                                        _colorIndex = _regressionResult.i(_columnIndex)
-                                        CellWriter.WriteNumber(_currentRecord.Pred.DfBetas(_colorIndex), _columnOffset, _regressionResult.S.SV(_rowIndex).FCol + _columnIndex - _regressionResult.Mdl.NoInt)
+                                        _coefficientIndex = _regressionResult.i(_columnIndex)
+                                        CellWriter.WriteNumber(_currentRecord.Pred.DfBetas(_coefficientIndex), _columnOffset, _regressionResult.S.SV(_rowIndex).FCol + _columnIndex - _regressionResult.Mdl.NoInt)
                                     Next _columnIndex
                                 Case 19
                                     For _columnIndex = 1 To _regressionResult.NAX
-                                        _colorIndex = _regressionResult.i(_columnIndex)
-                                        CellWriter.WriteNumber(_currentRecord.Observations.Xd(_colorIndex), _columnOffset, _regressionResult.S.SV(_rowIndex).FCol + _columnIndex - 1)
+                                        _coefficientIndex = _regressionResult.i(_columnIndex)
+                                        CellWriter.WriteNumber(_currentRecord.Observations.Xd(_coefficientIndex), _columnOffset, _regressionResult.S.SV(_rowIndex).FCol + _columnIndex - 1)
                                     Next _columnIndex
 
                             End Select
@@ -242,22 +242,22 @@ Namespace Reporting
                 If _regressionResult.S.SV(17).Active = 1 Or _regressionResult.S.SV(18).Active = 1 Then RowPredictor.PrepareInverseMatrix(_regressionResult)
                 If _regressionResult.S.SV(17).Active = 1 Then
                     For _rowIndex = 1 To _regressionResult.NAX + Abs(_regressionResult.Mdl.Intercept)
-                        For _colorIndex = 1 To _regressionResult.NAX + Abs(_regressionResult.Mdl.Intercept)
-                            CellWriter.WriteNumber(_regressionResult.Mat.XXI(_rowIndex, _colorIndex), _colorIndex, _regressionResult.S.SV(17).FCol + _rowIndex - 1)
-                        Next _colorIndex
+                        For _coefficientIndex = 1 To _regressionResult.NAX + Abs(_regressionResult.Mdl.Intercept)
+                            CellWriter.WriteNumber(_regressionResult.Mat.XXI(_rowIndex, _coefficientIndex), _coefficientIndex, _regressionResult.S.SV(17).FCol + _rowIndex - 1)
+                        Next _coefficientIndex
                     Next _rowIndex
                 End If
                 If _regressionResult.S.SV(18).Active = 1 Then
                     For _rowIndex = 1 To _regressionResult.NAX + Abs(_regressionResult.Mdl.Intercept)
-                        For _colorIndex = 1 To _regressionResult.NAX + Abs(_regressionResult.Mdl.Intercept)
+                        For _coefficientIndex = 1 To _regressionResult.NAX + Abs(_regressionResult.Mdl.Intercept)
                             ' A negative MSE writes the missing code instead of a scaled
                             ' covariance.
                             If _regressionResult.MSE >= 0 Then
-                                CellWriter.WriteNumber(_regressionResult.Mat.XXI(_rowIndex, _colorIndex) * _regressionResult.MSE, _colorIndex, _regressionResult.S.SV(18).FCol + _rowIndex - 1)
+                                CellWriter.WriteNumber(_regressionResult.Mat.XXI(_rowIndex, _coefficientIndex) * _regressionResult.MSE, _coefficientIndex, _regressionResult.S.SV(18).FCol + _rowIndex - 1)
                             Else
-                                CellWriter.WriteNumber(-1.7E+308, _colorIndex, _regressionResult.S.SV(18).FCol + _rowIndex - 1)
+                                CellWriter.WriteNumber(-1.7E+308, _coefficientIndex, _regressionResult.S.SV(18).FCol + _rowIndex - 1)
                             End If
-                        Next _colorIndex
+                        Next _coefficientIndex
                     Next _rowIndex
                 End If
             End If
@@ -309,8 +309,8 @@ Namespace Reporting
 
             ' DW stays missing when the sum of squared residuals from qualifying rows is near
             ' zero.
-            If Abs(_axisScale) > ReportSettings.Epsilon Then
-                _regressionResult.DW.DW = _gapWidth / _axisScale 'Tabachnick & Fidell Equation 4.25 p. 73
+            If Abs(_residualSquareSum) > ReportSettings.Epsilon Then
+                _regressionResult.DW.DW = _residualDifferenceSquareSum / _residualSquareSum 'Tabachnick & Fidell Equation 4.25 p. 73
             Else
                 _regressionResult.DW.DW = -1.7E+308
             End If

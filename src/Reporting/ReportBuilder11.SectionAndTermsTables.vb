@@ -9,12 +9,12 @@ Partial Friend NotInheritable Class ReportBuilder11
 		MatrixPrinter.ResetPrintType(_matrixPrint)
 
 		If _analysisMode = 1 Then
-			_fontSize = _regressionResult.NAX
+			_matrixRows = _regressionResult.NAX
 			_matrixPrint.SectionTitle = StringTable.GetString(862937)
 			ReportPrinter.AddSectionEntry(158, 79, _sectionIndex, _sections)
 		Else
 			_matrixPrint.SectionTitle = StringTable.GetString(864673)
-			_fontSize = _regressionResult.NAX1
+			_matrixRows = _regressionResult.NAX1
 			ReportPrinter.AddSectionEntry(159, 157, _sectionIndex, _sections)
 		End If
 
@@ -24,8 +24,8 @@ Partial Friend NotInheritable Class ReportBuilder11
 			.FixedColumn = 1
 			.FixedColumnLabel2 = StringTable.GetString(805030)
 			.FixedColumnFormat = _regressionResult.Fmt(3)
-			.NumRows = _fontSize
-			.NumColumns = _fontSize
+			.NumRows = _matrixRows
+			.NumColumns = _matrixRows
 			.MaxRows = ReportSettings.PageLayout.PageLimit
 			.MaxColumns = 3
 			.ColFormat(1) = _regressionResult.Fmt(4)
@@ -45,12 +45,12 @@ Partial Friend NotInheritable Class ReportBuilder11
 
 		' Arrays are indexed from 1, so index 0 is never filled. Column 1 of the table holds the
 		' eigenvalue and columns 2 to n+1 hold one variable each, offset by FixedColumn.
-		ReDim _indexLabels(_fontSize)
-		ReDim _columnLabels(_fontSize)
-		ReDim _labels(_fontSize)
-		ReDim _outputTable(_fontSize, _fontSize + 1)
+		ReDim _indexLabels(_matrixRows)
+		ReDim _columnLabels(_matrixRows)
+		ReDim _labels(_matrixRows)
+		ReDim _outputTable(_matrixRows, _matrixRows + 1)
 
-		For _iterationCount = 1 To _fontSize
+		For _iterationCount = 1 To _matrixRows
 			_auxRow = _regressionResult.i(_iterationCount)
 			' Only the entry at position NAX1 takes a fixed label; its column label stays empty.
 			If _iterationCount = _regressionResult.NAX1 Then
@@ -67,7 +67,7 @@ Partial Friend NotInheritable Class ReportBuilder11
 			End If
 
 			_evidenceSum = 0
-			For _innerIndex = 1 To _fontSize
+			For _innerIndex = 1 To _matrixRows
 				If _analysisMode = 1 Then
 					If _regressionResult.Mat.CorrEv(_innerIndex) > 0 Then
 						' The weight of eigenvalue j in variable i's variance is C(i,j)^2 / ev(j).
@@ -82,7 +82,7 @@ Partial Friend NotInheritable Class ReportBuilder11
 
 			' Each column is turned into percentages of its total, so it sums to 100. For example,
 			' weights 2 and 6 give a total of 8 and print as 25 and 75.
-			For _innerIndex = 1 To _fontSize
+			For _innerIndex = 1 To _matrixRows
 				If _evidenceSum > 0 Then
 					If _analysisMode = 1 Then
 						' Cells for skipped eigenvalues keep the 0 they got from ReDim.

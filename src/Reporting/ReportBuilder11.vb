@@ -13,7 +13,7 @@ Friend NotInheritable Partial Class ReportBuilder11
 
     Private _auxColumn As Integer
     Private _innerIndex As Integer
-    Private _meanValue As Double
+    Private _highLeverageCutoff As Double
 
     Private _zeroIndex As Integer
 
@@ -27,7 +27,7 @@ Friend NotInheritable Partial Class ReportBuilder11
     ''' Numeric fields start at 0, so an unset minimum and maximum both read as 0 and give a zero
     ''' range.
     ''' </summary>
-    Private _minimumX As Double
+    Private _termDf As Double
     Private _maximumX As Double
     Private _minimumY As Double
     Private _maximumY As Double
@@ -40,24 +40,24 @@ Friend NotInheritable Partial Class ReportBuilder11
     ''' GetLength(0) and GetLength(1) give the two bounds.
     ''' </summary>
     Private _dataMatrix As Double(,)
-    Private _scaleFactor As Double
+    Private _dfFitsCutoff As Double
 
     Private _analysisMode As Integer
     Private _criticalValue As Double
-    Private _originY As Double
-    Private _marginSize As Double
+    Private _fProbability As Double
+    Private _fRatio As Double
 
     Private _panel As FENBEFEN.PanelFrm
 
     Private _valueInfo As DataTypes.ValueType
 
-    Private _axisLength As Double
+    Private _cooksDistanceCutoff As Double
     ''' <summary>
     ''' Integer() fields start as Nothing rather than empty, so reading Length before an assignment
     ''' throws.
     ''' </summary>
     Private _selectedIndices As Integer()
-    Private _tickInterval As Double
+    Private _leverageCutoff As Double
 
     Private _header As ReportTypes.HeType
     Private _groupIndices As Integer()
@@ -74,9 +74,9 @@ Friend NotInheritable Partial Class ReportBuilder11
     Private _pointSize As Integer
 
     Private _lineWidth As Integer
-    Private _fontSize As Integer
+    Private _matrixRows As Integer
 
-    Private _colorIndex As Integer
+    Private _coefficientIndex As Integer
     Private _columnIndex As Integer
     Private _columnIndex2 As Integer
     Private _rowOffset As Integer
@@ -91,7 +91,7 @@ Friend NotInheritable Partial Class ReportBuilder11
     Private _intercept As Double
     Private CurrentLabel As String
     Private _subModel As CategoryModels.MRSubMDLType
-    Private _coefficient As Double
+    Private _termMeanSquare As Double
 
     Private _matrixPrint As MatrixPrinter.MatPrintType
 
@@ -120,7 +120,7 @@ Friend NotInheritable Partial Class ReportBuilder11
     Private _rankIndices As Integer()
     Private _captionText As String
 
-    Private _scaleOffset As Double
+    Private _pressResidual As Double
 
     Private _iterationCount As Integer
     Private _auxRow As Integer
@@ -130,8 +130,8 @@ Friend NotInheritable Partial Class ReportBuilder11
     Private _secondarySeries As PoissonModels.ObservationRecord
 
     Private _regressionOptions As ClusterModel.RegressionType
-    Private _intervalWidth As Double
-    Private _lowerLimit As Double
+    Private _previousPredicted As Double
+    Private _previousResidual As Double
     Private _r2Delta As Double
     ''' <summary>
     ''' String() fields also start as Nothing; an empty array and an unassigned one are not the
@@ -139,7 +139,7 @@ Friend NotInheritable Partial Class ReportBuilder11
     ''' </summary>
     Private _columnNames As String()
     Private _rowNames As String()
-    Private _residualSum As Double
+    Private _residualCutoff As Double
     Private _labels2 As String()
 
     Private _frameKind As Integer
@@ -148,17 +148,17 @@ Friend NotInheritable Partial Class ReportBuilder11
     Private _rulerIndex As Integer
     Private _sortedIndices As Integer()
 
-    Private _axisScale As Double
+    Private _residualSquareSum As Double
     Private _sectionIndex As Integer
     Private _sections As ReportTypes.SectionListType()
-    Private _gapWidth As Double
+    Private _residualDifferenceSquareSum As Double
     Private _scatterPlots As ScatterPlots.ScatterPlotType()
     Private _plotTitle As String
     Private _plotBuilder As ReportTypes.ScatPlotMakeType
-    Private _offsetX As Double
+    Private _termSumOfSquares As Double
     Private _gridRows As Integer
     Private _evidenceSum As Double
-    Private _maxWidth As Double
+    Private _eigenvalueSum As Double
     Private _cumulativePercent As Double
     Private _lines As String()
     Private _textLayout As ScatterPlots.TextLineStructure
