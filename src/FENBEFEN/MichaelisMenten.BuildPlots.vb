@@ -10,7 +10,7 @@ Partial Public NotInheritable Class MichaelisMenten
     ''' fatal error message is shown and no data are loaded.
     ''' </summary>
     Friend Sub BuildPlots(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As PanelFrm)
-        _dataSources = cells
+        _cells = cells
         _panel = panel
         On Error GoTo L1
         ReadFitParameters(_fitSettings, cells)

@@ -28,18 +28,18 @@ Partial Public NotInheritable Class MichaelisMenten
 
         For G = 1 To _groupSettings(_groupIndex).NumParms
             _currentLabel = "b[" & _groupSettings(_groupIndex).BName0(G)
-            Call PlotRenderer.CreateHistogram("", _dataSources(51).ParagraphValues(0), CInt(_dataSources(52).ParagraphValues(0)), _dataSources(51).ReportWidth, _sectionCounter, _sectionNames, _groupSettings(_groupIndex).BT.Nb, _groupSettings(_groupIndex).BT.MRB.B(G).X, " Beta Values", _currentLabel & GroupTag, _panel)
+            Call PlotRenderer.CreateHistogram("", _cells(51).ParagraphValues(0), CInt(_cells(52).ParagraphValues(0)), _cells(51).ReportWidth, _sectionCounter, _sectionNames, _groupSettings(_groupIndex).BT.Nb, _groupSettings(_groupIndex).BT.MRB.B(G).X, " Beta Values", _currentLabel & GroupTag, _panel)
         Next G
         ' Confidence-limit labels come after the beta labels. The prediction-limit labels follow
         ' in the same order, one per X value.
         For G = 1 To _groupSettings(_groupIndex).BT.NXVals
             _currentLabel = ReportSettings.Columns(_fitSettings.YVar) & "[" & ReportSettings.Columns(_fitSettings.XVar) & " = " & ValueFormatter.FormatValue(_groupSettings(_groupIndex).BT.XVals(G), _fitSettings.FmtX)
-            Call PlotRenderer.CreateHistogram("", _dataSources(51).ParagraphValues(0), CInt(_dataSources(52).ParagraphValues(0)), _dataSources(51).ReportWidth, _sectionCounter, _sectionNames, _groupSettings(_groupIndex).BT.Nb, _groupSettings(_groupIndex).BT.MRB.YCL(G).X, " Beta Values", _currentLabel & GroupTag, _panel)
+            Call PlotRenderer.CreateHistogram("", _cells(51).ParagraphValues(0), CInt(_cells(52).ParagraphValues(0)), _cells(51).ReportWidth, _sectionCounter, _sectionNames, _groupSettings(_groupIndex).BT.Nb, _groupSettings(_groupIndex).BT.MRB.YCL(G).X, " Beta Values", _currentLabel & GroupTag, _panel)
         Next G
         ' Leave room for the labels of the pred limits
         For G = 1 To _groupSettings(_groupIndex).BT.NXVals
             _currentLabel = ReportSettings.Columns(_fitSettings.YVar) & "[" & ReportSettings.Columns(_fitSettings.XVar) & " = " & ValueFormatter.FormatValue(_groupSettings(_groupIndex).BT.XVals(G), _fitSettings.FmtX)
-            Call PlotRenderer.CreateHistogram("", _dataSources(51).ParagraphValues(0), CInt(_dataSources(52).ParagraphValues(0)), _dataSources(51).ReportWidth, _sectionCounter, _sectionNames, _groupSettings(_groupIndex).BT.Nb, _groupSettings(_groupIndex).BT.MRB.YPL(G).X, " Beta Values", _currentLabel & GroupTag, _panel)
+            Call PlotRenderer.CreateHistogram("", _cells(51).ParagraphValues(0), CInt(_cells(52).ParagraphValues(0)), _cells(51).ReportWidth, _sectionCounter, _sectionNames, _groupSettings(_groupIndex).BT.Nb, _groupSettings(_groupIndex).BT.MRB.YPL(G).X, " Beta Values", _currentLabel & GroupTag, _panel)
         Next G
 
     End Sub

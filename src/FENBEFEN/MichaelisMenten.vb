@@ -20,7 +20,7 @@ Namespace FENBEFEN
         Private _levelCount As Integer
         Private _parameterCount As Integer
         Private _sectionCounter As Integer
-        Private _dataSources As CellRecord()
+        Private _cells As CellRecord()
         Private _pageIndex As Integer
         Private _columnNames As String()
         Private _rulers As RulerType()
