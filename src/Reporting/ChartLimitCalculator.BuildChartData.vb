@@ -35,11 +35,11 @@ Partial Friend NotInheritable Class ChartLimitCalculator
         ReDim CenterMatrix(SubgroupCount, 3), _matrixB(SubgroupCount, 3), _matrixC(SubgroupCount, 3)
         ReDim _tickValues(SubgroupCount), MeanMatrix(SubgroupCount, 3), _offsetGrid(SubgroupCount, 3)
         ReDim _rotationGrid(SubgroupCount, 3), ScaleMatrix(SubgroupCount, 3), _sectionGridC(SubgroupCount, 3)
-        ReDim _plotPoints(SubgroupCount), _plotXs(SubgroupCount), _plotYs(SubgroupCount)
+        ReDim _pooledVariance(SubgroupCount), _pooledSquareSum(SubgroupCount), _pooledDf(SubgroupCount)
         If _buildPass = 1 Then
             ReDim _sectionGridB(SubgroupCount, 3), _transformA(SubgroupCount, 3)
         End If
-        ReDim _plotWeights(SubgroupCount), _plotZs(SubgroupCount)
+        ReDim _pooledSdDf(SubgroupCount), _pooledSdSquareSum(SubgroupCount)
         ReDim MeanStdMatrix(SubgroupCount, 3), _transformC(SubgroupCount, 3)
         ReDim _optionValues(SubgroupCount), _optionOffsets(SubgroupCount), _extraValuesB(Parameters.NumVars)
 
@@ -68,7 +68,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
         ReDim Parameters.rbarLow(SubgroupCount), Parameters.rbarUp(SubgroupCount)
 
         ReDim Parameters.Count(SubgroupCount)
-        ReDim _plotIndices(SubgroupCount)
+        ReDim _largestSubgroupSize(SubgroupCount)
 
         ReDim _groupSizes(SubgroupCount), _groupOffsets(SubgroupCount)
 
@@ -162,7 +162,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                         _footerNames(Parameters.obscount) = ""
                     End If
                     _subgroupValueCount = 0
-                    _weightD = 0
+                    _subgroupMean = 0
                     _transformLimit = 1.7E+308
                     _transformStep = -1.7E+308
                     ' RawData is sized for every column, filled only with present values, then
@@ -171,14 +171,14 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                     ReDim Preserve Subgroups(SubgroupIndex).RawData(Parameters.NumVars)
                     For _seriesCount = 1 To Parameters.NumVars
                         If Not _flagArray(_seriesCount) Then
-                            _weightA = CDbl(_transformExtras(_seriesCount))
-                            _extraValuesB(_seriesCount) = _weightA
+                            _currentValue = CDbl(_transformExtras(_seriesCount))
+                            _extraValuesB(_seriesCount) = _currentValue
                             'obtain min and max of y-axis variable(s)
-                            Call MathHelper.WidenRange(_weightA, _intercept, _slope)
-                            Call MathHelper.WidenRange(_weightA, _transformLimit, _transformStep)
-                            _weightD += _extraValuesB(_seriesCount)
+                            Call MathHelper.WidenRange(_currentValue, _intercept, _slope)
+                            Call MathHelper.WidenRange(_currentValue, _transformLimit, _transformStep)
+                            _subgroupMean += _extraValuesB(_seriesCount)
                             _subgroupValueCount = _subgroupValueCount + 1
-                            Subgroups(SubgroupIndex).RawData(_subgroupValueCount) = _weightA
+                            Subgroups(SubgroupIndex).RawData(_subgroupValueCount) = _currentValue
                         End If
                     Next
                     Subgroups(SubgroupIndex).NumRawData = _subgroupValueCount
@@ -189,13 +189,13 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                     If Row > 0 Then
                         Parameters.Count(Row) += 1
                         _rankOrder(Row) += _subgroupValueCount
-                        MeanStdMatrix(Row, 1) += _weightD
+                        MeanStdMatrix(Row, 1) += _subgroupMean
                         _coefficients(Row) += Subgroups(SubgroupIndex).Range
                     End If
                     Subgroups(SubgroupIndex).Count = _subgroupValueCount
                     '---Compute mean of this subgroup
-                    _weightD /= _subgroupValueCount
-                    Subgroups(SubgroupIndex).xbar = _weightD
+                    _subgroupMean /= _subgroupValueCount
+                    Subgroups(SubgroupIndex).xbar = _subgroupMean
                     ' -1.7E+308 marks the MA and EWMA fields as not computed yet.
                     If Parameters.ShowMA = 1 Then
                         Subgroups(SubgroupIndex).Ewmaxbar = -1.7E+308
@@ -222,8 +222,8 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                     If _subgroupValueCount > Parameters.MaxCount Then
                         Parameters.MaxCount = _subgroupValueCount
                     End If
-                    If Row > 0 AndAlso _subgroupValueCount > _plotIndices(Row) Then
-                        _plotIndices(Row) = _subgroupValueCount
+                    If Row > 0 AndAlso _subgroupValueCount > _largestSubgroupSize(Row) Then
+                        _largestSubgroupSize(Row) = _subgroupValueCount
                     End If
                     If Row > 0 Then
                         _optionOffsets(Row) = _optionOffsets(Row) + 1
@@ -232,38 +232,38 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                         If Row > 0 Then
                             _optionValues(Row) = _optionValues(Row) + 1
                         End If
-                        ' The _pastFirstValue flag skips the first present value, so _plotYs grows by
-                        ' n - 1 per subgroup. _plotXs over _plotYs is then the pooled variance.
+                        ' The _pastFirstValue flag skips the first present value, so _pooledDf grows by
+                        ' n - 1 per subgroup. _pooledSquareSum over _pooledDf is then the pooled variance.
                         ' Example: subgroups of 3 and 4 values add 2 + 3 = 5 degrees of freedom.
                         _pastFirstValue = 0
                         Subgroups(SubgroupIndex).SD = 0
                         For _seriesCount = 1 To Parameters.NumVars
                             If Not _flagArray(_seriesCount) Then
-                                _deviation = (_extraValuesB(_seriesCount) - _weightD)
+                                _deviation = (_extraValuesB(_seriesCount) - _subgroupMean)
                                 _deviation = _deviation * _deviation
                                 Subgroups(SubgroupIndex).SSTotal += _deviation
                                 If Row > 0 Then
-                                    _plotXs(Row) += _deviation
+                                    _pooledSquareSum(Row) += _deviation
                                 End If
                                 Subgroups(SubgroupIndex).SD += _deviation
                                 If _pastFirstValue = 1 Then
                                     Subgroups(SubgroupIndex).SsTotalCount += 1
                                     If Row > 0 Then
-                                        _plotYs(Row) += 1.0
+                                        _pooledDf(Row) += 1.0
                                     End If
                                 End If
                                 _pastFirstValue = 1
                             End If
                         Next
                         ' Only subgroups with spread reach the block below, but every subgroup adds
-                        ' its degrees of freedom to _plotWeights, so the pooled SD at 480 counts
+                        ' its degrees of freedom to _pooledSdDf, so the pooled SD at 480 counts
                         ' constant subgroups too.
-                        If Row > 0 Then _plotWeights(Row) += _subgroupValueCount - 1
+                        If Row > 0 Then _pooledSdDf(Row) += _subgroupValueCount - 1
                         If Subgroups(SubgroupIndex).SD > 0.0 Then
                             ' Sample SD with an n - 1 divisor. Example: 2, 4, 6 give mean 4,
                             ' squared deviations summing to 8, SD = sqrt(8 / 2) = 2.
                             Subgroups(SubgroupIndex).SD = Math.Sqrt(Subgroups(SubgroupIndex).SD / (_subgroupValueCount - 1))
-                            If Row > 0 Then _plotZs(Row) += Subgroups(SubgroupIndex).SD * Subgroups(SubgroupIndex).SD * (_subgroupValueCount - 1)
+                            If Row > 0 Then _pooledSdSquareSum(Row) += Subgroups(SubgroupIndex).SD * Subgroups(SubgroupIndex).SD * (_subgroupValueCount - 1)
                             Call MathHelper.WidenRange(Subgroups(SubgroupIndex).SD, _skewAngle, _rotationAngle)
                             If Row > 0 Then
                                 _tickValues(Row) += Subgroups(SubgroupIndex).SD
@@ -279,7 +279,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                 End If
             Next
         Else
-            ReDim _transformExtras(_rowsPerPage)
+            ReDim _transformExtras(_largestVariableNumber)
             Parameters.obscount = 0
             ' Subgroups is sized to the last worksheet row, enough for one entry per row read. It
             ' is trimmed to obscount once reading ends.
@@ -354,22 +354,22 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                             End If
 
                             _subgroupValueCount = 0
-                            _weightD = 0
+                            _subgroupMean = 0
                             _transformLimit = 1.7E+308
                             _transformStep = -1.7E+308
                             ReDim Preserve Subgroups(SubgroupIndex).RawData(Parameters.NumVars)
                             For _seriesCount = 1 To Parameters.NumVars
                                 If Not _valueEntries(_seriesCount).IsMissing Then
-                                    _weightA = CDbl(_transformExtras(_valueEntries(_seriesCount).VarNo))
-                                    _extraValuesB(_seriesCount) = _weightA
+                                    _currentValue = CDbl(_transformExtras(_valueEntries(_seriesCount).VarNo))
+                                    _extraValuesB(_seriesCount) = _currentValue
 
                                     'obtain min and max of y-axis variable(s)
-                                    Call MathHelper.WidenRange(_weightA, _intercept, _slope)
-                                    Call MathHelper.WidenRange(_weightA, _transformLimit, _transformStep)
+                                    Call MathHelper.WidenRange(_currentValue, _intercept, _slope)
+                                    Call MathHelper.WidenRange(_currentValue, _transformLimit, _transformStep)
 
-                                    _weightD += _extraValuesB(_seriesCount)
+                                    _subgroupMean += _extraValuesB(_seriesCount)
                                     _subgroupValueCount = _subgroupValueCount + 1
-                                    Subgroups(SubgroupIndex).RawData(_subgroupValueCount) = _weightA
+                                    Subgroups(SubgroupIndex).RawData(_subgroupValueCount) = _currentValue
                                 End If
                             Next
                             Subgroups(SubgroupIndex).NumRawData = _subgroupValueCount
@@ -379,13 +379,13 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                             If Row > 0 Then
                                 Parameters.Count(Row) += 1
                                 _rankOrder(Row) += _subgroupValueCount
-                                MeanStdMatrix(Row, 1) += _weightD
+                                MeanStdMatrix(Row, 1) += _subgroupMean
                                 _coefficients(Row) += Subgroups(SubgroupIndex).Range
                             End If
                             Subgroups(SubgroupIndex).Count = _subgroupValueCount
                             '---Compute mean of this subgroup
-                            _weightD /= _subgroupValueCount
-                            Subgroups(SubgroupIndex).xbar = _weightD
+                            _subgroupMean /= _subgroupValueCount
+                            Subgroups(SubgroupIndex).xbar = _subgroupMean
                             If Parameters.ShowMA = 1 Then
                                 Subgroups(SubgroupIndex).Ewmaxbar = -1.7E+308
                                 Subgroups(SubgroupIndex).ExLimits.Upper = -1.7E+308
@@ -412,8 +412,8 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                             If _subgroupValueCount > Parameters.MaxCount Then
                                 Parameters.MaxCount = _subgroupValueCount
                             End If
-                            If Row > 0 AndAlso _subgroupValueCount > _plotIndices(Row) Then
-                                _plotIndices(Row) = _subgroupValueCount
+                            If Row > 0 AndAlso _subgroupValueCount > _largestSubgroupSize(Row) Then
+                                _largestSubgroupSize(Row) = _subgroupValueCount
                             End If
                             If Row > 0 Then
                                 _optionOffsets(Row) = _optionOffsets(Row) + 1
@@ -427,26 +427,26 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                                 For _seriesCount = 1 To Parameters.NumVars
                                     If Not _valueEntries(_seriesCount).IsMissing Then
 
-                                        _deviation = (_extraValuesB(_seriesCount) - _weightD)
+                                        _deviation = (_extraValuesB(_seriesCount) - _subgroupMean)
                                         _deviation = _deviation * _deviation
                                         Subgroups(SubgroupIndex).SSTotal += _deviation
                                         If Row > 0 Then
-                                            _plotXs(Row) += _deviation
+                                            _pooledSquareSum(Row) += _deviation
                                         End If
                                         Subgroups(SubgroupIndex).SD += _deviation
                                         If _pastFirstValue = 1 Then
                                             Subgroups(SubgroupIndex).SsTotalCount += 1
                                             If Row > 0 Then
-                                                _plotYs(Row) += 1.0
+                                                _pooledDf(Row) += 1.0
                                             End If
                                         End If
                                         _pastFirstValue = 1
                                     End If
                                 Next
-                                If Row > 0 Then _plotWeights(Row) += _subgroupValueCount - 1
+                                If Row > 0 Then _pooledSdDf(Row) += _subgroupValueCount - 1
                                 If Subgroups(SubgroupIndex).SD > 0.0 Then
                                     Subgroups(SubgroupIndex).SD = Math.Sqrt(Subgroups(SubgroupIndex).SD / (_subgroupValueCount - 1))
-                                    If Row > 0 Then _plotZs(Row) += Subgroups(SubgroupIndex).SD * Subgroups(SubgroupIndex).SD * (_subgroupValueCount - 1)
+                                    If Row > 0 Then _pooledSdSquareSum(Row) += Subgroups(SubgroupIndex).SD * Subgroups(SubgroupIndex).SD * (_subgroupValueCount - 1)
                                     Call MathHelper.WidenRange(Subgroups(SubgroupIndex).SD, _skewAngle, _rotationAngle)
                                     If Row > 0 Then
                                         _tickValues(Row) += Subgroups(SubgroupIndex).SD
@@ -514,13 +514,13 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                 Parameters.f1mc = NormalDistribution.SdSpreadFactor(2, AdjustedMeanRatio)
             End If
 
-            If _plotYs(Row) > 1.0 Then
-                _plotPoints(Row) = _plotXs(Row) / _plotYs(Row)
+            If _pooledDf(Row) > 1.0 Then
+                _pooledVariance(Row) = _pooledSquareSum(Row) / _pooledDf(Row)
                 If _buildPass = 1 Then
-                    _sectionGridB(Row, 1) = If(_plotWeights(Row) > 0, Math.Sqrt(_plotZs(Row) / _plotWeights(Row)), 0.0)
+                    _sectionGridB(Row, 1) = If(_pooledSdDf(Row) > 0, Math.Sqrt(_pooledSdSquareSum(Row) / _pooledSdDf(Row)), 0.0)
                 End If
             Else
-                _plotPoints(Row) = 0.0
+                _pooledVariance(Row) = 0.0
                 _sectionGridB(Row, 1) = 0.0
             End If
 
@@ -545,20 +545,20 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                         End With
                     End If
 
-                    _subgroupMean = Subgroups(SubgroupIndex).xbar
+                    _currentMean = Subgroups(SubgroupIndex).xbar
                     ' Here -1.7E+308 means "no value", both when there is no previous point yet
                     ' and when a subgroup mean is not set.
-                    If _previousMean <> -1.7E+308 And _subgroupMean <> -1.7E+308 Then
+                    If _previousMean <> -1.7E+308 And _currentMean <> -1.7E+308 Then
                         _movingRangeCount = _movingRangeCount + 1
-                        Subgroups(SubgroupIndex).Range = Math.Abs(_previousMean - _subgroupMean)
+                        Subgroups(SubgroupIndex).Range = Math.Abs(_previousMean - _currentMean)
                         Call MathHelper.WidenRange(Subgroups(SubgroupIndex).Range, MinLowerRange, MaxUpperRange)
                         _movingRangeSum += Subgroups(SubgroupIndex).Range
                     Else
                         Subgroups(SubgroupIndex).Range = -1.7E+308
                     End If
 
-                    If _subgroupMean <> -1.7E+308 Then
-                        _previousMean = _subgroupMean
+                    If _currentMean <> -1.7E+308 Then
+                        _previousMean = _currentMean
                     End If
                 Next
                 Call ProgressReporter.DoEvents()

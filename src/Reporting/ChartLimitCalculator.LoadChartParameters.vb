@@ -387,25 +387,25 @@ Partial Friend NotInheritable Class ChartLimitCalculator
             _extraLabelsA(0) = _labels(3)
             _extraLabelsB(0) = ""
             ReDim _valueEntries(_labelIndex)
-            _rowsPerPage = 0
+            _largestVariableNumber = 0
             _listEveryVariableName = 0
-            ' One pass computes three things: _rowsPerPage as the largest variable number,
+            ' One pass computes three things: _largestVariableNumber as the largest variable number,
             ' _listEveryVariableName = 1 when any two neighbouring selected variables are more than one number
             ' apart, and _maxObservationCount as the largest observation count. For example, variables 3,
             ' 4, 5 leave _listEveryVariableName at 0, while 3 and 7 set it to 1.
             For _seriesCount = 1 To _labelIndex
                 _extraLabelsA(_seriesCount) = ColumnWriter.FormatFactor(_factorsO(_seriesCount), _plotLevel, 0)
                 _valueEntries(_seriesCount) = _factorsO(_seriesCount).Var
-                If (_rowsPerPage < _factorsO(_seriesCount).Var.VarNo) Then
-                    _rowsPerPage = _factorsO(_seriesCount).Var.VarNo
+                If (_largestVariableNumber < _factorsO(_seriesCount).Var.VarNo) Then
+                    _largestVariableNumber = _factorsO(_seriesCount).Var.VarNo
                 End If
                 If (_seriesCount <= .NumVars) And (_seriesCount > 1) Then
                     If (Math.Abs(_factorsO(_seriesCount).Var.VarNo - _factorsO(_seriesCount - 1).Var.VarNo) > 1) Then
                         _listEveryVariableName = 1
                     End If
                 End If
-                _printCopies = CellWriter.CountObservations(_factorsO(_seriesCount).Var.VarNo, _lastRow)
-                If _printCopies > _maxObservationCount Then _maxObservationCount = _printCopies
+                _observationCount = CellWriter.CountObservations(_factorsO(_seriesCount).Var.VarNo, _lastRow)
+                If _observationCount > _maxObservationCount Then _maxObservationCount = _observationCount
                 ProgressReporter.DoEvents()
             Next _seriesCount
 

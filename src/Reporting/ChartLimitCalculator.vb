@@ -132,14 +132,14 @@ Namespace Reporting
 		Private _baseTitle As String
 		Private _groupSizes() As Integer
 		Private _groupOffsets() As Integer
-		Private _rowsPerPage As Integer
+		Private _largestVariableNumber As Integer
 		Private _columnsPerPage As Integer
 		Private _firstRow As Integer
 
 		Private _lastRow As Integer
 
 		Private _meanMovingRange As Double
-		Private _printCopies As Integer
+		Private _observationCount As Integer
 		Private _matPrintType As MatrixPrinter.MatPrintType
 		Private _maxObservationCount As Integer
 		Private _responseObservationCount As Integer
@@ -308,11 +308,11 @@ Namespace Reporting
 		Private _scatPlotMaker As ReportTypes.ScatPlotMakeType
 
 		Private _plotScale As Double
-		Private _plotXs() As Double
-		Private _plotYs() As Double
-		Private _plotZs() As Double
-		Private _plotWeights() As Double
-		Private _plotIndices() As Integer
+		Private _pooledSquareSum() As Double
+		Private _pooledDf() As Double
+		Private _pooledSdSquareSum() As Double
+		Private _pooledSdDf() As Double
+		Private _largestSubgroupSize() As Integer
 		Private _plotOffsetX As Double
 		Private _plotOffsetY As Double
 		Private Column As Integer
@@ -323,7 +323,7 @@ Namespace Reporting
 		Private _plotHeightRatio As Double
 		Private _plotAspect As Double
 		Private _plotInset As Double
-		Private _plotPoints() As Double
+		Private _pooledVariance() As Double
 		Private _plotAngle As Double
 		Private _plotShift As Double
 		Private _plotSpread As Double
@@ -333,7 +333,7 @@ Namespace Reporting
 		Private _plotBins() As Integer
 		Private _plotLimit As Double
 		Private _chartMode As Integer
-		Private _subgroupMean As Double
+		Private _currentMean As Double
 		Private _plotLevel As Integer
 		Private _factorsO() As Factors.FactorType
 		Private _varInfo As ImportModels.VarInfoType
@@ -341,10 +341,10 @@ Namespace Reporting
 		Private _extraValueEntries() As DataTypes.ValueType
 		Private _itemNames() As String
 		Private _itemLabels() As String
-		Private _weightA As Double
+		Private _currentValue As Double
 		Private _weightB As Double
 		Private _weightC As Double
-		Private _weightD As Double
+		Private _subgroupMean As Double
 		Private _plotMax As Double
 		Private _plotMin As Double
 		Private _transformA(,) As Double
