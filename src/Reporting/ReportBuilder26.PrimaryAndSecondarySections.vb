@@ -25,9 +25,9 @@ Namespace Reporting
             End Select
 
             matrix.HeaderStyle = _headerStyle
-            matrix.ColumnJustify = _reportStyle
-            matrix.ColumnWidthMode = _reportAlignment
-            matrix.CustomColumnWidthText = _headerText
+            matrix.ColumnJustify = _columnJustify
+            matrix.ColumnWidthMode = _columnWidthMode
+            matrix.CustomColumnWidthText = _customColumnWidthText
             matrix.HeaderFlag = _headerFlag
             matrix.DoubleSpaced = True
             matrix.CornerLabel = StringTable.GetString(1286479)
@@ -150,9 +150,9 @@ Namespace Reporting
 
             matrix.SectionTitle2 = StringTable.GetString(1286799) & _reportName
             matrix.HeaderStyle = _headerStyle
-            matrix.ColumnJustify = _reportStyle
-            matrix.ColumnWidthMode = _reportAlignment
-            matrix.CustomColumnWidthText = _headerText
+            matrix.ColumnJustify = _columnJustify
+            matrix.ColumnWidthMode = _columnWidthMode
+            matrix.CustomColumnWidthText = _customColumnWidthText
             matrix.HeaderFlag = _headerFlag
             matrix.DoubleSpaced = True
             matrix.CornerLabel = StringTable.GetString(1286479)

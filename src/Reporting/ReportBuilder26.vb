@@ -31,9 +31,9 @@ Partial Friend NotInheritable Class ReportBuilder26
     Private _footerText As String
     Private _significanceLevel As Double, _exactTestLimit As Double
     Private _headerFlag As Integer
-    Private _reportStyle As MatrixPrinter.Justification
-    Private _reportAlignment As MatrixPrinter.ColumnWidthMode
-    Private _headerText As String
+    Private _columnJustify As MatrixPrinter.Justification
+    Private _columnWidthMode As MatrixPrinter.ColumnWidthMode
+    Private _customColumnWidthText As String
     Private _activeTab As Integer
     Private _sectionFlags(4) As Integer
 #End Region
@@ -144,9 +144,9 @@ Partial Friend NotInheritable Class ReportBuilder26
         'Ruler Vars (Posn 19-30)
         _startColumn = _plotSeries(19).ParagraphValues(0)                                    ' caption font
         _headerStyle = _plotSeries(20).ParagraphValues(0)                                    ' numbers/symbols font
-        _reportStyle = _plotSeries(45).ParagraphValues(0)
-        _reportAlignment = _plotSeries(46).ParagraphValues(0)
-        _headerText = _plotSeries(48).ParagraphValues(0)
+        _columnJustify = _plotSeries(45).ParagraphValues(0)
+        _columnWidthMode = _plotSeries(46).ParagraphValues(0)
+        _customColumnWidthText = _plotSeries(48).ParagraphValues(0)
         _headerFlag = _plotSeries(49).ParagraphValues(0)
         _activeTab = _plotSeries(50).ParagraphValues(0)
 
