@@ -10,11 +10,11 @@ Partial Friend NotInheritable Class BoxPlotReport
         _primaryValueType.InternalType = FENBEFEN.Enums._InternalType.Numeric
         _tertiaryValueType.InternalType = FENBEFEN.Enums._InternalType.Numeric
 
-        _authorName = ColumnWriter.FormatFactor(_auxFactors(_factorIndex), _factorValue, 0)
-        _companyName = ColumnWriter.FormatFactor(_auxFactors(_currentIteration), _factorValue, 0)
+        _firstGroupName = ColumnWriter.FormatFactor(_auxFactors(_factorIndex), _nameOption, 0)
+        _secondGroupName = ColumnWriter.FormatFactor(_auxFactors(_currentIteration), _nameOption, 0)
 
-        _dataFilePath = _authorName
-        _reportTitle = _companyName
+        _firstSampleLabel = _firstGroupName
+        _secondSampleLabel = _secondGroupName
 
         ' Each array has slots 0 to _dataRowCount. N is raised before it is used as an index, so
         ' slot 0 stays unused and the k-th stored value sits at index k.
@@ -79,8 +79,8 @@ Partial Friend NotInheritable Class BoxPlotReport
         _primaryValueType.VarNo = _auxFactors(_factorIndex).Var.VarNo
         _primaryValueType.InternalType = FENBEFEN.Enums._InternalType.Numeric
 
-        ' The label is formatted from the same factor and _factorValue as _projectName below.
-        _breakLabel = ColumnWriter.FormatFactor(_auxFactors(_factorIndex), _factorValue, 0)
+        ' The label is formatted from the same factor and _nameOption as _breakFactorName below.
+        _breakLabel = ColumnWriter.FormatFactor(_auxFactors(_factorIndex), _nameOption, 0)
 
         ReDim _weightValues(_dataRowCount)
         ReDim _upperBounds(_dataRowCount)
@@ -91,16 +91,16 @@ Partial Friend NotInheritable Class BoxPlotReport
         HypothesisTests.ResetMeanStats(_secondMeanOption)
         HypothesisTests.ResetTwoMeansResult(_ttest)
 
-        _projectName = ColumnWriter.FormatFactor(_auxFactors(_factorIndex), _factorValue, 0)
+        _breakFactorName = ColumnWriter.FormatFactor(_auxFactors(_factorIndex), _nameOption, 0)
         ' Both samples share one variable, and each label names one of the two break levels.
-        _authorName = ColumnWriter.FormatLevels(_breakRow, _breakParams, _factors, _grid, _factorValue, _legendPosition)
-        _companyName = ColumnWriter.FormatLevels(_breakCol, _breakParams, _factors, _grid, _factorValue, _legendPosition)
+        _firstGroupName = ColumnWriter.FormatLevels(_breakRow, _breakParams, _factors, _grid, _nameOption, _labelOption)
+        _secondGroupName = ColumnWriter.FormatLevels(_breakCol, _breakParams, _factors, _grid, _nameOption, _labelOption)
 
         ' Each sample label is the variable name joined to its level label.
-        _dataFilePath = _projectName &
-            StringTable.GetString(926351) & _authorName
-        _reportTitle = _projectName &
-            StringTable.GetString(926351) & _companyName
+        _firstSampleLabel = _breakFactorName &
+            StringTable.GetString(926351) & _firstGroupName
+        _secondSampleLabel = _breakFactorName &
+            StringTable.GetString(926351) & _secondGroupName
 
         For _dataRow = _firstDataRow To _lastDataRow
             If (_dataRow Mod 1000) = 0 Then

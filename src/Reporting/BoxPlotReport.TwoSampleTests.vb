@@ -85,8 +85,8 @@ Namespace Reporting
             ' group gets only its descriptive statistics.
             If _meanOption.N > 0 And _secondMeanOption.N > 0 Then
 
-                _mannWhitneyOption.VarName(1) = _authorName
-                _mannWhitneyOption.VarName(2) = _companyName
+                _mannWhitneyOption.VarName(1) = _firstGroupName
+                _mannWhitneyOption.VarName(2) = _secondGroupName
 
                 ' The matrix width is the larger N. The shorter group's trailing cells stay zero,
                 ' and _rankArray tells the tests how many entries each row really holds.
@@ -162,9 +162,9 @@ Namespace Reporting
                 ' A nonzero _showHistograms turns on histograms, a nonzero _showProbabilityPlots turns on
                 ' probability plots, and a nonzero _showBoxPlot turns on the box plot.
                 If _showHistograms <> 0 Then
-                    PlotRenderer.CreateHistogram("", _cells(24).Values(0), _cells(25).Values(0), _cells(24).Number, _columnIndex, _labels, _rankArray(1), _weightValues, StringTable.GetString(917920) & _dataFilePath, _dataFilePath, _inputPanel)
+                    PlotRenderer.CreateHistogram("", _cells(24).Values(0), _cells(25).Values(0), _cells(24).Number, _columnIndex, _labels, _rankArray(1), _weightValues, StringTable.GetString(917920) & _firstSampleLabel, _firstSampleLabel, _inputPanel)
                     ProgressReporter.DoEvents()
-                    PlotRenderer.CreateHistogram("", _cells(24).Values(0), _cells(25).Values(0), _cells(24).Number, _columnIndex, _labels, _rankArray(2), _upperBounds, StringTable.GetString(917920) & _reportTitle, _reportTitle, _inputPanel)
+                    PlotRenderer.CreateHistogram("", _cells(24).Values(0), _cells(25).Values(0), _cells(24).Number, _columnIndex, _labels, _rankArray(2), _upperBounds, StringTable.GetString(917920) & _secondSampleLabel, _secondSampleLabel, _inputPanel)
                     ProgressReporter.DoEvents()
                 End If
 
@@ -173,15 +173,15 @@ Namespace Reporting
                     ProgressReporter.DoEvents()
 
                     _secondaryValueType = _primaryValueType
-                    PlotRenderer.CreateProbPlot(_cells(28), _cells(29), _factorValue, _columnIndex, _labels, _rankArray(1), _weightValues, _dataFilePath, _inputPanel, 1, 0)
+                    PlotRenderer.CreateProbPlot(_cells(28), _cells(29), _nameOption, _columnIndex, _labels, _rankArray(1), _weightValues, _firstSampleLabel, _inputPanel, 1, 0)
                     ProgressReporter.DoEvents()
 
                     If _tertiaryValueType.VarNo > 0 Then
                         _quaternaryValueType = _tertiaryValueType
-                        PlotRenderer.CreateProbPlot(_cells(28), _cells(29), _factorValue, _columnIndex, _labels, _rankArray(2), _upperBounds, _reportTitle, _inputPanel, 1, 0)
+                        PlotRenderer.CreateProbPlot(_cells(28), _cells(29), _nameOption, _columnIndex, _labels, _rankArray(2), _upperBounds, _secondSampleLabel, _inputPanel, 1, 0)
                     Else
                         _quaternaryValueType = _tertiaryValueType
-                        PlotRenderer.CreateProbPlot(_cells(28), _cells(29), _factorValue, _columnIndex, _labels, _rankArray(2), _upperBounds, _reportTitle, _inputPanel, 1, 0)
+                        PlotRenderer.CreateProbPlot(_cells(28), _cells(29), _nameOption, _columnIndex, _labels, _rankArray(2), _upperBounds, _secondSampleLabel, _inputPanel, 1, 0)
                     End If
                     ProgressReporter.DoEvents()
 
@@ -200,7 +200,7 @@ Namespace Reporting
 
                     _boxPlotConfig.SPL.EditInteractive = CInt(_cells(36).Values(0))
 
-                    _boxPlotConfig.SPL.VariableLabels = _factorValue
+                    _boxPlotConfig.SPL.VariableLabels = _nameOption
 
                     _boxPlotConfig.SPL.NumGroups = 2
                     _boxPlotConfig.SPL.NumGrp1s = 2
@@ -216,22 +216,22 @@ Namespace Reporting
                         _boxPlotConfig.SPL.Labels.Y = StringTable.GetString(808356)
                         _boxPlotConfig.SPL.Labels.X = StringTable.GetString(143841)
 
-                        _boxPlotConfig.SPL.GroupName(1) = _dataFilePath
-                        _boxPlotConfig.SPL.GroupName(2) = _reportTitle
+                        _boxPlotConfig.SPL.GroupName(1) = _firstSampleLabel
+                        _boxPlotConfig.SPL.GroupName(2) = _secondSampleLabel
 
-                        _boxPlotConfig.SPL.Grp1Name(1) = _dataFilePath
-                        _boxPlotConfig.SPL.Grp1Name(2) = _reportTitle
+                        _boxPlotConfig.SPL.Grp1Name(1) = _firstSampleLabel
+                        _boxPlotConfig.SPL.Grp1Name(2) = _secondSampleLabel
 
                     Else
 
-                        _boxPlotConfig.SPL.Labels.Y = ColumnWriter.FormatFactor(_auxFactors(_factorIndex), _factorValue, 0)
+                        _boxPlotConfig.SPL.Labels.Y = ColumnWriter.FormatFactor(_auxFactors(_factorIndex), _nameOption, 0)
                         _boxPlotConfig.SPL.Labels.X = StringTable.GetString(26420)
 
-                        _boxPlotConfig.SPL.GroupName(1) = _authorName
-                        _boxPlotConfig.SPL.GroupName(2) = _companyName
+                        _boxPlotConfig.SPL.GroupName(1) = _firstGroupName
+                        _boxPlotConfig.SPL.GroupName(2) = _secondGroupName
 
-                        _boxPlotConfig.SPL.Grp1Name(1) = _authorName
-                        _boxPlotConfig.SPL.Grp1Name(2) = _companyName
+                        _boxPlotConfig.SPL.Grp1Name(1) = _firstGroupName
+                        _boxPlotConfig.SPL.Grp1Name(2) = _secondGroupName
 
                     End If
 

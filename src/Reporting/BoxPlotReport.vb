@@ -73,8 +73,8 @@ Partial Friend NotInheritable Class BoxPlotReport
    Private _chiSquareValue As Double
    Private _pValue As Double
    Private _zScore As Double
-   Private _dataFilePath As String
-   Private _reportTitle As String
+   Private _firstSampleLabel As String
+   Private _secondSampleLabel As String
    Private _valueIndex As Integer
    Private _tStatistic As Double
    Private _dataRow As Integer
@@ -135,14 +135,14 @@ Partial Friend NotInheritable Class BoxPlotReport
    Private _chartGrid As Object
    Private _chartPalette As Object
    Private _chartLabel As Object
-   Private _legendPosition As Integer
+   Private _labelOption As Integer
    Private _primaryValueType As DataTypes.ValueType
    Private _secondaryValueType As DataTypes.ValueType
    Private _spanB As Integer
    Private _tertiaryValueType As DataTypes.ValueType
    Private _quaternaryValueType As DataTypes.ValueType
    Private _outputWidth As Integer
-   Private _factorValue As Integer
+   Private _nameOption As Integer
    Private _previewImage As Object
    Private _printerSettings As Object
    Private _exportOptions As Object
@@ -153,9 +153,9 @@ Partial Friend NotInheritable Class BoxPlotReport
    Private _selectionModel As Object
    Private _scrollState As Object
    Private _zoomState As Object
-   Private _projectName As String
-   Private _authorName As String
-   Private _companyName As String
+   Private _breakFactorName As String
+   Private _firstGroupName As String
+   Private _secondGroupName As String
    Private _versionText As String
    Private _cacheStore As Object
    Private _sessionState As Object
