@@ -31,7 +31,7 @@ Partial Friend NotInheritable Class TwoStageRegression
 
       Call LoadLabels()
 
-      _sheetCount = CInt(_plotSpecs(210).ParagraphValues(0))
+      _nameOption = CInt(_plotSpecs(210).ParagraphValues(0))
 
       Call CellWriter.ReadVariables(_plotSpecs(1).ParagraphValues(0), 0, 0, _responseCount, _model.YVars)
       Call CellWriter.ReadVariables(_plotSpecs(2).ParagraphValues(0), 0, 0, _model.NumXexVars, _model.XexVars)
@@ -181,7 +181,7 @@ Partial Friend NotInheritable Class TwoStageRegression
       ReDim _model.VT(_model.NumVars)
       _columnCount = 0
       For i = 1 To _model.NumVars
-         _model.Collab(i) = ColumnWriter.FormatFactor(_model.Vars(i), _sheetCount, 0)
+         _model.Collab(i) = ColumnWriter.FormatFactor(_model.Vars(i), _nameOption, 0)
          _model.VT(i) = _model.Vars(i).Var
          ' _columnCount ends as the highest source column number used by any model variable.
          If _columnCount < _model.Vars(i).Var.VarNo Then _columnCount = _model.Vars(i).Var.VarNo
@@ -226,14 +226,14 @@ Partial Friend NotInheritable Class TwoStageRegression
       End If
 
 
-      _plotIndex = CellWriter.GetCount()
+      _dataRowCount = CellWriter.GetCount()
       ' With no data rows there is nothing to fit, so the report stops here.
-      If _plotIndex < 1 Then
+      If _dataRowCount < 1 Then
          _errorMessage = _labelTable(27)
          GoTo ErrorExit
       End If
 
-      _totalRows = _plotIndex
+      _totalRows = _dataRowCount
 
       Call ProgressReporter.DoEvents()
       Call ReportPrinter.ResetDocument(_report)
@@ -290,7 +290,7 @@ Partial Friend NotInheritable Class TwoStageRegression
             If _showResidualProbabilityPlot <> 0 Then
                probLabel = StringTable.GetString(567891) & _model.Collab(1)
                Call ArraySorter.Sort(_model.NumRowsNoMissing, _yValues)
-               Call PlotRenderer.CreateProbPlot(_plotSpecs(258), _plotSpecs(259), _sheetCount, _sectionIndex, _sectionNames, _model.NumRowsNoMissing, _yValues, probLabel, _parentPanel, 1, 0)
+               Call PlotRenderer.CreateProbPlot(_plotSpecs(258), _plotSpecs(259), _nameOption, _sectionIndex, _sectionNames, _model.NumRowsNoMissing, _yValues, probLabel, _parentPanel, 1, 0)
             End If
 
             Call ProgressReporter.DoEvents()

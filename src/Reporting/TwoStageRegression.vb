@@ -18,7 +18,7 @@ Partial Friend NotInheritable Class TwoStageRegression
 	Dim _observationCount As Integer
 	Dim _bookmarkIndex As Integer
 	Dim _sectionIndex As Integer
-	Dim _plotIndex As Integer
+	Dim _dataRowCount As Integer
 	''' <summary>
 	''' No size is declared, so this array is Nothing until a ReDim sizes it, as are the other
 	''' unsized arrays.
@@ -67,7 +67,7 @@ Partial Friend NotInheritable Class TwoStageRegression
 	Dim _rowStart As Integer
 
 	Dim _weightSum As Double
-	Dim _sheetCount As Integer
+	Dim _nameOption As Integer
 
 	Dim _warningMessage As String
 	Dim _hausmanMessage As String
