@@ -13,9 +13,9 @@ Partial Friend NotInheritable Class GridBuilder
     Dim _colA As Integer
     Dim _retryCount As Integer
     Dim MatrixC As Double(,)
-    Dim _gapHeight As Double
-    Dim _barWidth As Double
-    Dim _barHeight As Double
+    Dim _standardizedWeight As Double
+    Dim _correlation As Double
+    Dim _termVariance As Double
 
     Private Sub Build()
         ' Data rows start at grid row 2 and the row label goes in column 0, so rows 0 and 1 stay
@@ -111,15 +111,15 @@ Partial Friend NotInheritable Class GridBuilder
                         _accumulator = 0
                         For _criticalSection = 1 To _sampleCount2
                             MatrixPrinter.MapToBlockIndex(_rowMap(_criticalSection), (_rowMap(_criticalSection)), _retryCount, _colA)
-                            _barHeight = GridCounts(_retryCount, _colA)
+                            _termVariance = GridCounts(_retryCount, _colA)
                             SecondNorm = GridCounts(_retryCount, _colA)
                             MatrixPrinter.MapToBlockIndex(_rowMap(_currentRow), (_rowMap(_criticalSection)), _retryCount, _colA)
                             _cellValue = GridCounts(_retryCount, _colA)
                             MatrixPrinter.MapToBlockIndex(_rowMap(_currentRow), (_rowMap(_currentRow)), _retryCount, _colA)
                             _normA = GridCounts(_retryCount, _colA)
-                            _gapHeight = WeightMatrix(_criticalSection, _columnIndex2) * Math.Sqrt(_barHeight / Ratio)
-                            _barWidth = _cellValue / Math.Sqrt(_normA * SecondNorm)
-                            _accumulator += _gapHeight * _barWidth
+                            _standardizedWeight = WeightMatrix(_criticalSection, _columnIndex2) * Math.Sqrt(_termVariance / Ratio)
+                            _correlation = _cellValue / Math.Sqrt(_normA * SecondNorm)
+                            _accumulator += _standardizedWeight * _correlation
                         Next
                         ResultGrid(_currentRow + 1, _columnIndex2 + 1 - 1) = ValueFormatter.FormatValue(_accumulator, StringTable.GetString(892374))
                     Case 6

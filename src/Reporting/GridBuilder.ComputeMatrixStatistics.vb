@@ -143,8 +143,8 @@ Partial Friend NotInheritable Class GridBuilder
                     _meanWeight = _barValues(_sectionIndex)
 
                     For _topMargin = _sectionIndex To SectionCount
-                        MatrixPrinter.MapToBlockIndex(_topMargin, _sectionIndex, _dstRow, _labelCount)
-                        _capacityMatrix(_dstRow, _labelCount) = _capacityMatrix(_dstRow, _labelCount) + _meanWeight * _barValues(_topMargin)
+                        MatrixPrinter.MapToBlockIndex(_topMargin, _sectionIndex, _dstRow, _dstColumn)
+                        _capacityMatrix(_dstRow, _dstColumn) = _capacityMatrix(_dstRow, _dstColumn) + _meanWeight * _barValues(_topMargin)
                     Next
 
                 Next
@@ -181,11 +181,11 @@ Partial Friend NotInheritable Class GridBuilder
         Next
 
         ' The last group is the reference; the others store n times (group mean minus grand mean).
-        _lineStyle = TotalRows - 1
+        _groupDf = TotalRows - 1
         _printHeight = 1.0R / RowVector(TotalRows)
         _rotatedMatrix = New Double(TotalRows, SectionCount) {}
 
-        For _sectionIndex = 1 To _lineStyle
+        For _sectionIndex = 1 To _groupDf
 
             For _innerIndex = 1 To SectionCount
                 _rotatedMatrix(_sectionIndex, _innerIndex) = RowVector(_sectionIndex) * (LeftMatrix(_sectionIndex, _innerIndex) - LeftMatrix(0, _innerIndex))
@@ -196,7 +196,7 @@ Partial Friend NotInheritable Class GridBuilder
         _demands = New Double(SectionCount) {}
         ' Ratio is N minus the number of groups; for example, N = 30 with 3 groups gives 27.
         BaseOffset = RowVector(0)
-        Scale = _lineStyle
+        Scale = _groupDf
         Ratio = BaseOffset - Scale - 1.0R
 
         For _sectionIndex = 1 To SectionCount
@@ -211,9 +211,9 @@ Partial Friend NotInheritable Class GridBuilder
                     ' The weights 1/n_last, plus 1/n_i on the diagonal, add back the last group's
                     ' share, giving the between-group matrix; subtracting it from the total leaves
                     ' the within-group matrix.
-                    For _innerIndex = 1 To _lineStyle
+                    For _innerIndex = 1 To _groupDf
 
-                        For _criticalSection = 1 To _lineStyle
+                        For _criticalSection = 1 To _groupDf
                             _factorBias = _printHeight
 
                             If _innerIndex = _criticalSection Then

@@ -1,54 +1,54 @@
 Namespace Reporting
 Partial Friend NotInheritable Class GridBuilder
 
-    Private _axisMin As Double
-    Private _axisMax As Double
+    Private _pivotRowC As Double
+    Private _pivotRowA As Double
     Private _pivotRowB As Double
     Private _columnIndex2 As Integer
     Private ColumnOrder() As Integer
     Private _rowValueC As Double
     Private _columnCount As Integer
     Private _rowCount2 As Integer
-    Private _confidence As Double
-    Private _degreesOfFreedom As Double
-    Private _chiSquare As Double
+    Private _rowValueA As Double
+    Private _pivotA As Double
+    Private _pivotB As Double
     Private _rowValueB As Double
-    Private _pointCount As Integer
-    Private _markCount As Integer
-    Private _bottomMargin As Integer
-    Private _gridRows As Integer
+    Private _blockColumn As Integer
+    Private _blockRow As Integer
+    Private _innerBlockColumn As Integer
+    Private _innerBlockRow As Integer
     Private _pivotColumn As Integer
     Private _pivotRow As Integer
     Private _rowMap() As Integer
     Private _pivotC As Double
-    Private _maxCount As Integer
+    Private _sweepStatus As Integer
 
 #Region " Private Methods "
 
     ''' <summary>
-    ''' One sweep on the variable at _firstColumn, applied in step to all three matrices. _maxCount
+    ''' One sweep on the variable at _firstColumn, applied in step to all three matrices. _sweepStatus
     ''' is 0 on success and -1 when a pivot is below Epsilon. On -1 no matrix has been changed yet.
     ''' </summary>
     Private Sub InvertMatrix()
         'Perform the sweep step of the SWEEP algorithm.
 
-        _maxCount = 0
+        _sweepStatus = 0
         _criticalSection = _firstColumn
 
         Call MatrixPrinter.MapToBlockIndex(_criticalSection, (_criticalSection), _pivotRow, _pivotColumn)
 
-        _degreesOfFreedom = _capacityMatrix(_pivotRow, _pivotColumn)
-        If _degreesOfFreedom < ReportSettings.Epsilon Then
-            _maxCount = -1
+        _pivotA = _capacityMatrix(_pivotRow, _pivotColumn)
+        If _pivotA < ReportSettings.Epsilon Then
+            _sweepStatus = -1
             Exit Sub
         Else
-            _chiSquare = _matrixB(_pivotRow, _pivotColumn)
+            _pivotB = _matrixB(_pivotRow, _pivotColumn)
             _pivotC = _inputMatrix(_pivotRow, _pivotColumn)
 
             ' All three pivots are checked against Epsilon. The third matrix's entries
             ' are scaled only when its pivot is positive.
-            If _chiSquare < ReportSettings.Epsilon OrElse _pivotC < ReportSettings.Epsilon Then
-                _maxCount = -1
+            If _pivotB < ReportSettings.Epsilon OrElse _pivotC < ReportSettings.Epsilon Then
+                _sweepStatus = -1
                 Exit Sub
             End If
         End If
@@ -56,14 +56,14 @@ Partial Friend NotInheritable Class GridBuilder
         ' Scales the pivot row and column by the pivot, including the pivot cell itself, which is
         ' replaced at the end.
         For _sectionIndex = 1 To SectionCount
-            Call MatrixPrinter.MapToBlockIndex(_sectionIndex, _criticalSection, _markCount, _pointCount)
+            Call MatrixPrinter.MapToBlockIndex(_sectionIndex, _criticalSection, _blockRow, _blockColumn)
 
-            _capacityMatrix(_markCount, _pointCount) = _capacityMatrix(_markCount, _pointCount) / _degreesOfFreedom
+            _capacityMatrix(_blockRow, _blockColumn) = _capacityMatrix(_blockRow, _blockColumn) / _pivotA
 
-            _matrixB(_markCount, _pointCount) = _matrixB(_markCount, _pointCount) / _chiSquare
+            _matrixB(_blockRow, _blockColumn) = _matrixB(_blockRow, _blockColumn) / _pivotB
 
             If _pivotC > 0.0 Then
-                _inputMatrix(_markCount, _pointCount) = _inputMatrix(_markCount, _pointCount) / _pivotC
+                _inputMatrix(_blockRow, _blockColumn) = _inputMatrix(_blockRow, _blockColumn) / _pivotC
             End If
         Next
 
@@ -72,42 +72,42 @@ Partial Friend NotInheritable Class GridBuilder
         ' and 3 with d = 4 become 0.5*0.75*4 = 1.5 = 2*3/4.
         For _sectionIndex = 1 To SectionCount
             If Not _sectionIndex = _criticalSection Then
-                Call MatrixPrinter.MapToBlockIndex(_sectionIndex, _criticalSection, _markCount, _pointCount)
+                Call MatrixPrinter.MapToBlockIndex(_sectionIndex, _criticalSection, _blockRow, _blockColumn)
 
-                _confidence = _capacityMatrix(_markCount, _pointCount)
-                _rowValueB = _matrixB(_markCount, _pointCount)
-                _rowValueC = _inputMatrix(_markCount, _pointCount)
+                _rowValueA = _capacityMatrix(_blockRow, _blockColumn)
+                _rowValueB = _matrixB(_blockRow, _blockColumn)
+                _rowValueC = _inputMatrix(_blockRow, _blockColumn)
 
                 ' The sign is flipped only when the two variables' sweep flags differ and the
                 ' pivot index is lower.
                 If Not _activeFlags(_criticalSection) = _activeFlags(_sectionIndex) Then
                     If _criticalSection < _sectionIndex Then
-                        _confidence = -_confidence
+                        _rowValueA = -_rowValueA
                         _rowValueB = -_rowValueB
                         _rowValueC = -_rowValueC
                     End If
                 End If
 
                 For _innerIndex = _sectionIndex To SectionCount
-                    Call MatrixPrinter.MapToBlockIndex(_sectionIndex, _innerIndex, _dstRow, _labelCount)
+                    Call MatrixPrinter.MapToBlockIndex(_sectionIndex, _innerIndex, _dstRow, _dstColumn)
 
                     If Not _innerIndex = _criticalSection Then
 
-                        Call MatrixPrinter.MapToBlockIndex(_innerIndex, _criticalSection, _gridRows, _bottomMargin)
+                        Call MatrixPrinter.MapToBlockIndex(_innerIndex, _criticalSection, _innerBlockRow, _innerBlockColumn)
 
-                        _axisMax = _capacityMatrix(_gridRows, _bottomMargin)
-                        _pivotRowB = _matrixB(_gridRows, _bottomMargin)
-                        _axisMin = _inputMatrix(_gridRows, _bottomMargin)
+                        _pivotRowA = _capacityMatrix(_innerBlockRow, _innerBlockColumn)
+                        _pivotRowB = _matrixB(_innerBlockRow, _innerBlockColumn)
+                        _pivotRowC = _inputMatrix(_innerBlockRow, _innerBlockColumn)
 
                         If Not (_activeFlags(_criticalSection) = _activeFlags(_innerIndex)) AndAlso _innerIndex < _criticalSection Then
-                            _axisMax = -_axisMax
+                            _pivotRowA = -_pivotRowA
                             _pivotRowB = -_pivotRowB
-                            _axisMin = -_axisMin
+                            _pivotRowC = -_pivotRowC
                         End If
 
-                        _capacityMatrix(_dstRow, _labelCount) = _capacityMatrix(_dstRow, _labelCount) - _confidence * _axisMax * _degreesOfFreedom
-                        _matrixB(_dstRow, _labelCount) = _matrixB(_dstRow, _labelCount) - _rowValueB * _pivotRowB * _chiSquare
-                        _inputMatrix(_dstRow, _labelCount) = _inputMatrix(_dstRow, _labelCount) - _rowValueC * _axisMin * _pivotC
+                        _capacityMatrix(_dstRow, _dstColumn) = _capacityMatrix(_dstRow, _dstColumn) - _rowValueA * _pivotRowA * _pivotA
+                        _matrixB(_dstRow, _dstColumn) = _matrixB(_dstRow, _dstColumn) - _rowValueB * _pivotRowB * _pivotB
+                        _inputMatrix(_dstRow, _dstColumn) = _inputMatrix(_dstRow, _dstColumn) - _rowValueC * _pivotRowC * _pivotC
 
                     End If
 
@@ -116,15 +116,15 @@ Partial Friend NotInheritable Class GridBuilder
                 ' This negation must come after the inner loop. Rows processed earlier and later
                 ' both read this entry and need it unnegated.
                 If _sectionIndex < _criticalSection Then
-                    _capacityMatrix(_markCount, _pointCount) = -_capacityMatrix(_markCount, _pointCount)
-                    _matrixB(_markCount, _pointCount) = -_matrixB(_markCount, _pointCount)
-                    _inputMatrix(_markCount, _pointCount) = -_inputMatrix(_markCount, _pointCount)
+                    _capacityMatrix(_blockRow, _blockColumn) = -_capacityMatrix(_blockRow, _blockColumn)
+                    _matrixB(_blockRow, _blockColumn) = -_matrixB(_blockRow, _blockColumn)
+                    _inputMatrix(_blockRow, _blockColumn) = -_inputMatrix(_blockRow, _blockColumn)
                 End If
             End If
         Next
 
-        _capacityMatrix(_pivotRow, _pivotColumn) = 1.0 / _degreesOfFreedom
-        _matrixB(_pivotRow, _pivotColumn) = 1.0 / _chiSquare
+        _capacityMatrix(_pivotRow, _pivotColumn) = 1.0 / _pivotA
+        _matrixB(_pivotRow, _pivotColumn) = 1.0 / _pivotB
         _inputMatrix(_pivotRow, _pivotColumn) = 1.0 / _pivotC
         ' The flag toggles between 0 and 1, so sweeping the same index twice returns it to 0.
         _activeFlags(_criticalSection) = _activeFlags(_criticalSection) + 1

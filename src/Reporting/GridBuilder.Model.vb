@@ -11,7 +11,7 @@ Partial Friend NotInheritable Class GridBuilder
     Private Panel As FENBEFEN.PanelFrm
     Private _colIndex As Integer
     Private _srcRow As Integer
-    Private _labelCount As Integer
+    Private _dstColumn As Integer
     Private _dstRow As Integer
     Private _innerIndex As Integer
     Private _currentCol As Integer
@@ -37,8 +37,8 @@ Partial Friend NotInheritable Class GridBuilder
         NoteWriter.AppendText(Panel.RichTextBox_Notes, Labels(88))
 
         MatrixPrinter.MapToBlockIndexChecked(_sampleCount2, (_sampleCount2), _hiddenCount, _columnLimit)
-        If _lineStyle < _sampleCount2 Then
-            RowCount = _lineStyle
+        If _groupDf < _sampleCount2 Then
+            RowCount = _groupDf
         Else
             RowCount = _sampleCount2
         End If
@@ -52,8 +52,8 @@ Partial Friend NotInheritable Class GridBuilder
                 ' The destination pair uses positions 1 to _sampleCount2. Only pairs with inner >=
                 ' outer are filled.
                 MatrixPrinter.MapToBlockIndex(_columnMap(_sectionIndex), _columnMap(_innerIndex), _srcRow, _colIndex)
-                MatrixPrinter.MapToBlockIndex(_sectionIndex, _innerIndex, _dstRow, _labelCount)
-                _projectionMatrix(_dstRow, _labelCount) = GridCounts(_srcRow, _colIndex) / Ratio
+                MatrixPrinter.MapToBlockIndex(_sectionIndex, _innerIndex, _dstRow, _dstColumn)
+                _projectionMatrix(_dstRow, _dstColumn) = GridCounts(_srcRow, _colIndex) / Ratio
             Next
         Next
 
@@ -79,14 +79,14 @@ Partial Friend NotInheritable Class GridBuilder
         ' scaled matrix above. _accumulator holds one entry of the inner product.
         For _sectionIndex = 1 To _sampleCount2
             For _innerIndex = _sectionIndex To _sampleCount2
-                MatrixPrinter.MapToBlockIndex(_sectionIndex, _innerIndex, _dstRow, _labelCount)
+                MatrixPrinter.MapToBlockIndex(_sectionIndex, _innerIndex, _dstRow, _dstColumn)
                 For _currentCol = 1 To _sampleCount2
                     _accumulator = 0.0
                     For _criticalSection = 1 To _sampleCount2
                         MatrixPrinter.MapToBlockIndex(_columnMap(_currentCol), _columnMap(_criticalSection), _sampleRow, _endRow)
                         _accumulator += _covariance(_criticalSection, _innerIndex) * ((Grid(_sampleRow, _endRow) - GridCounts(_sampleRow, _endRow)) / Scale)
                     Next
-                    _projectionMatrix(_dstRow, _labelCount) = _projectionMatrix(_dstRow, _labelCount) + _covariance(_currentCol, _sectionIndex) * _accumulator
+                    _projectionMatrix(_dstRow, _dstColumn) = _projectionMatrix(_dstRow, _dstColumn) + _covariance(_currentCol, _sectionIndex) * _accumulator
                 Next
             Next
         Next
@@ -143,11 +143,11 @@ Partial Friend NotInheritable Class GridBuilder
         ReDim ShiftCoefficients(TotalRows, SectionCount)
         For _sectionIndex = 1 To SectionCount
             If _activeFlags(_sectionIndex) = 1 Then
-                For _criticalSection = 1 To _lineStyle
+                For _criticalSection = 1 To _groupDf
                     For _innerIndex = 1 To SectionCount
                         If _activeFlags(_innerIndex) = 1 Then
-                            MatrixPrinter.MapToBlockIndex(_sectionIndex, _innerIndex, _dstRow, _labelCount)
-                            ShiftCoefficients(_criticalSection, _sectionIndex) = ShiftCoefficients(_criticalSection, _sectionIndex) + _capacityMatrix(_dstRow, _labelCount) * _rotatedMatrix(_criticalSection, _innerIndex)
+                            MatrixPrinter.MapToBlockIndex(_sectionIndex, _innerIndex, _dstRow, _dstColumn)
+                            ShiftCoefficients(_criticalSection, _sectionIndex) = ShiftCoefficients(_criticalSection, _sectionIndex) + _capacityMatrix(_dstRow, _dstColumn) * _rotatedMatrix(_criticalSection, _innerIndex)
                         End If
                     Next
                 Next
@@ -160,7 +160,7 @@ Partial Friend NotInheritable Class GridBuilder
             _chartTitle = Labels(30)
             Exit Sub
         End If
-        For _criticalSection = 1 To _lineStyle
+        For _criticalSection = 1 To _groupDf
             ShiftCoefficients(_criticalSection, 0) = RowVector(_criticalSection) / RowVector(0)
             For _innerIndex = 1 To SectionCount
                 If _activeFlags(_innerIndex) = 1 Then
@@ -170,12 +170,12 @@ Partial Friend NotInheritable Class GridBuilder
         Next
 
         ' Column 0 starts at 1 and the other columns start at 0. Each then has its values in rows
-        ' 1 to _lineStyle subtracted.
+        ' 1 to _groupDf subtracted.
         ShiftCoefficients(TotalRows, 0) = 1.0
         For _sectionIndex = 0 To SectionCount
             ' Or evaluates both sides, so _activeFlags(0) is read as well and must exist.
             If _sectionIndex = 0 Or _activeFlags(_sectionIndex) = 1 Then
-                For _innerIndex = 1 To _lineStyle
+                For _innerIndex = 1 To _groupDf
                     ShiftCoefficients(TotalRows, _sectionIndex) = ShiftCoefficients(TotalRows, _sectionIndex) - ShiftCoefficients(_innerIndex, _sectionIndex)
                 Next
             End If
@@ -187,8 +187,8 @@ Partial Friend NotInheritable Class GridBuilder
                 For _criticalSection = 1 To TotalRows
                     For _innerIndex = 1 To SectionCount
                         If _activeFlags(_innerIndex) = 1 Then
-                            MatrixPrinter.MapToBlockIndex(_sectionIndex, _innerIndex, _dstRow, _labelCount)
-                            TransposedMatrix(_criticalSection, _sectionIndex) = TransposedMatrix(_criticalSection, _sectionIndex) + _inputMatrix(_dstRow, _labelCount) * LeftMatrix(_criticalSection, _innerIndex)
+                            MatrixPrinter.MapToBlockIndex(_sectionIndex, _innerIndex, _dstRow, _dstColumn)
+                            TransposedMatrix(_criticalSection, _sectionIndex) = TransposedMatrix(_criticalSection, _sectionIndex) + _inputMatrix(_dstRow, _dstColumn) * LeftMatrix(_criticalSection, _innerIndex)
                         End If
                     Next
                 Next

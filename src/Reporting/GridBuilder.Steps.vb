@@ -18,7 +18,7 @@ Partial Friend NotInheritable Class GridBuilder
     ''' <summary>
     ''' The statistics of removing variable _sectionIndex, which is in the model, as Optimize
     ''' finds those of entering one that is not: from the swept diagonals its partial Wilks'
-    ''' lambda (Baseline is 1 less it), F to remove on _lineStyle and N - _lineStyle - _sampleCount2
+    ''' lambda (Baseline is 1 less it), F to remove on _groupDf and N - _groupDf - _sampleCount2
     ''' degrees of freedom (ValueC) with its probability (ValueE), and the variable's squared
     ''' multiple correlation with the others in the model (ValueF). The variable of smallest F is
     ''' kept as the one to remove (_lastRow, its statistics in _primaryFactor, _bandWidth and
@@ -29,12 +29,12 @@ Partial Friend NotInheritable Class GridBuilder
         Dim lambda As Double = 1.0#
         If Math.Abs(_matrixB(_rowIndex, _columnIndex)) >= ReportSettings.Epsilon Then lambda = _capacityMatrix(_rowIndex, _columnIndex) / _matrixB(_rowIndex, _columnIndex)
         Baseline = 1.0# - lambda
-        Dim df2 As Double = RowVector(0) - _lineStyle - _sampleCount2
+        Dim df2 As Double = RowVector(0) - _groupDf - _sampleCount2
         ValueC = 999.0#
         ValueE = 0.0#
-        If lambda * _lineStyle >= ReportSettings.Epsilon AndAlso df2 > 0 Then
-            ValueC = Math.Max(Baseline * df2, 0.0#) / (lambda * _lineStyle)
-            ValueE = 1.0# - NormalDistribution.FCdf(ValueC, _lineStyle, df2)
+        If lambda * _groupDf >= ReportSettings.Epsilon AndAlso df2 > 0 Then
+            ValueC = Math.Max(Baseline * df2, 0.0#) / (lambda * _groupDf)
+            ValueE = 1.0# - NormalDistribution.FCdf(ValueC, _groupDf, df2)
         End If
         ValueF = 0.0#
         If _demands(_sectionIndex) > ReportSettings.Epsilon AndAlso Math.Abs(_capacityMatrix(_rowIndex, _columnIndex)) >= ReportSettings.Epsilon Then
@@ -178,7 +178,7 @@ Partial Friend NotInheritable Class GridBuilder
                 If varNo = _bestFactorNo And varNo <> _lastRow Then AlternateValue *= 1.0# - _bestSlack
                 InvertMatrix()
                 _boxStyle += 1
-            Loop Until _maxCount = -1
+            Loop Until _sweepStatus = -1
         End If
 
         PrepareSections()

@@ -13,13 +13,13 @@ Partial Friend NotInheritable Class GridBuilder
     Private _rowCount As Integer
     Private _mode As Integer
     Private _pivotValues() As Double
-    Private _offsetX As Double
-    Private _pixelWidth As Integer
+    Private _expSum As Double
+    Private _predictorIndex As Integer
     Private _currentRow As Integer
     Private _valueTypes() As DataTypes.ValueType
     Private _valueObjects() As Object
-    Private _barCount As Integer
-    Private _barOffset As Double
+    Private _predictorMissing As Integer
+    Private _predictorValue As Double
     Private _factorSource As Object
     Private _factorScore As Double
     Private _factorWeights() As Double
@@ -108,7 +108,7 @@ Partial Friend NotInheritable Class GridBuilder
 
                     If _activeFlags(_innerIndex) = 1 Then
                         _activeCount = _activeCount + 1
-                        _barOffset = _valueObjects(_factors(_innerIndex).Var.VarNo)
+                        _predictorValue = _valueObjects(_factors(_innerIndex).Var.VarNo)
                         _factorWeights(_sectionIndex) = _factorWeights(_sectionIndex) + _valueObjects(_factors(_innerIndex).Var.VarNo) * TransposedMatrix(_sectionIndex, _innerIndex)
                     End If
 
@@ -135,14 +135,14 @@ Partial Friend NotInheritable Class GridBuilder
             ' 0.119.
             _factorScore = _factorWeights(_bestIndex)
 
-            _offsetX = 0.0#
+            _expSum = 0.0#
 
             For _sectionIndex = 1 To TotalRows
-                _offsetX += Math.Exp(_factorWeights(_sectionIndex) - _factorScore)
+                _expSum += Math.Exp(_factorWeights(_sectionIndex) - _factorScore)
             Next _sectionIndex
 
             For _sectionIndex = 1 To TotalRows
-                _factorWeights(_sectionIndex) = Math.Exp(_factorWeights(_sectionIndex) - _factorScore) / _offsetX
+                _factorWeights(_sectionIndex) = Math.Exp(_factorWeights(_sectionIndex) - _factorScore) / _expSum
             Next _sectionIndex
 
         End If
@@ -172,26 +172,26 @@ Partial Friend NotInheritable Class GridBuilder
         ' missing, 2 means only the group is missing, and -1 means both are missing.
         If _recordFlag <> 0 Then
 
-            _barCount = 0
+            _predictorMissing = 0
 
-            For _pixelWidth = 1 To SectionCount
+            For _predictorIndex = 1 To SectionCount
 
-                If _valueTypes(_pixelWidth).IsMissing Then
-                    _barCount = 1
+                If _valueTypes(_predictorIndex).IsMissing Then
+                    _predictorMissing = 1
                     Exit For
                 End If
 
-            Next _pixelWidth
+            Next _predictorIndex
 
             If _valueTypes(_dataSetIndex).IsMissing = 0 Then
 
-                If _barCount = 0 Then
+                If _predictorMissing = 0 Then
                     _recordFlag = 0
                 Else
                     _recordFlag = 1
                 End If
 
-            ElseIf _barCount = 0 Then
+            ElseIf _predictorMissing = 0 Then
                 _recordFlag = 2
             Else
                 _recordFlag = -1

@@ -7,19 +7,19 @@ Partial Friend NotInheritable Class GridBuilder
 
 	Private _lastColumn As Integer, _maxAllowedDeviation As Double, _
 		_bestFactorNo As Integer, _lastRow As Integer, _
-		_labelOffset As Double, _capacityMatrix(,) As Double, _
+		_partialLambda As Double, _capacityMatrix(,) As Double, _
 		_demands() As Double, _matrixB(,) As Double, _
 		DecimalPlaces As Integer, ValueC As Double, _
-		_centerY As Double, _bandWidth As Double, _
+		_fDenominator As Double, _bandWidth As Double, _
 		_chartTitle As String, _bestSectionValue As Double, _
-		_legendWidth As Double, Header As ReportTypes.HeType, _
+		_fNumerator As Double, Header As ReportTypes.HeType, _
 		_sectionIndex As Integer, _columnIndex As Integer, _
 		_rowIndex As Integer, _activeFlags() As Integer, _
 		_criticalSection As Integer, AlternateValue As Double, _
 		_linesOnPage As Integer, _bestValue As Double, _
 		_lowestCost As Double, _alternateSectionCount As Integer, _
 		RowVector() As Integer, _sampleCount2 As Integer, _
-		_lineStyle As Integer, _boxStyle As Integer, _
+		_groupDf As Integer, _boxStyle As Integer, _
 		SectionCount As Integer
 	Private _extraValues As Object(), _
 		ValueE As Double, _
@@ -121,38 +121,38 @@ Partial Friend NotInheritable Class GridBuilder
 					_columnIndex _
 					)
 
-				_labelOffset = 1.0#
-				' Capacity below Epsilon keeps _labelOffset at 1, so Baseline and _legendWidth
+				_partialLambda = 1.0#
+				' Capacity below Epsilon keeps _partialLambda at 1, so Baseline and _fNumerator
 				' both end at zero.
 				If _capacityMatrix(_rowIndex, _columnIndex) >= ReportSettings.Epsilon Then
-					_labelOffset = _matrixB(_rowIndex, _columnIndex) / _capacityMatrix(_rowIndex, _columnIndex)
+					_partialLambda = _matrixB(_rowIndex, _columnIndex) / _capacityMatrix(_rowIndex, _columnIndex)
 					' Applied once: only the critical section divides AlternateValue, then the
 					' flag is cleared so later sections leave it alone.
 					If _adjustPending = 1 Then
 						If _sectionIndex = _criticalSection Then
-							AlternateValue = AlternateValue / _labelOffset
+							AlternateValue = AlternateValue / _partialLambda
 							_adjustPending = 0
 						End If
 					End If
 				End If
 
-				Baseline = 1.0# - _labelOffset
-				' Residual degrees of freedom, clamped at zero. With RowVector(0)=50, _lineStyle=1
+				Baseline = 1.0# - _partialLambda
+				' Residual degrees of freedom, clamped at zero. With RowVector(0)=50, _groupDf=1
 				' and 3 active sections: 50-1-3-1=45; Baseline 0.2 gives 9.
-				_legendWidth = Baseline * (RowVector(0) - _lineStyle - _sampleCount2 - 1)
-				If _legendWidth < 0.0# Then _legendWidth = 0.0#
-				_centerY = _labelOffset * _lineStyle
+				_fNumerator = Baseline * (RowVector(0) - _groupDf - _sampleCount2 - 1)
+				If _fNumerator < 0.0# Then _fNumerator = 0.0#
+				_fDenominator = _partialLambda * _groupDf
 				ValueF = 0.0#
 				' Share of demand not covered by capacity, kept to 0..1 by the clamps here and
 				' after the selection; zero demand leaves it at 0.
 				If _demands(_sectionIndex) > ReportSettings.Epsilon Then ValueF = (_demands(_sectionIndex) - _capacityMatrix(_rowIndex, _columnIndex)) / _demands(_sectionIndex)
 				If ValueF < 0.0# Then ValueF = 0.0#
-				' Continuing the example, _labelOffset 0.8 gives _centerY 0.8 and ValueC = 9/0.8 =
+				' Continuing the example, _partialLambda 0.8 gives _fDenominator 0.8 and ValueC = 9/0.8 =
 				' 11.25. A near-zero divisor uses the 999 sentinel with ValueE 0, so that section
 				' passes the deviation test whenever the limit is positive.
-				If _centerY >= ReportSettings.Epsilon Then
-					ValueC = _legendWidth / _centerY
-					ValueE = 1.0# - NormalDistribution.FCdf(ValueC, _lineStyle, RowVector(0) - _lineStyle - _sampleCount2 - 1)
+				If _fDenominator >= ReportSettings.Epsilon Then
+					ValueC = _fNumerator / _fDenominator
+					ValueE = 1.0# - NormalDistribution.FCdf(ValueC, _groupDf, RowVector(0) - _groupDf - _sampleCount2 - 1)
 				Else
 					ValueC = 999.0#
 					ValueE = 0.0#
