@@ -117,9 +117,9 @@ Partial Friend NotInheritable Class ReportBuilder20
             If _data.ValidCount > 0 Then
                 ComputeAverages()
                 ' Sample means feed three later consumers: the Kruskal-Wallis output under
-                ' _boxWidth, SaveGroupData and SaveResidualsToSheet.
-                If _boxWidth <> 0 Or _boxHeight <> 0 Or _correlationMatrices.SaveResiduals <> 0 Then ComputeSampleMeans()
-                If _boxHeight <> 0 Then SaveGroupData()
+                ' _showKruskalWallis, SaveGroupData and SaveResidualsToSheet.
+                If _showKruskalWallis <> 0 Or _storeGroupData <> 0 Or _correlationMatrices.SaveResiduals <> 0 Then ComputeSampleMeans()
+                If _storeGroupData <> 0 Then SaveGroupData()
                 ReportSettings.PageLayout.OutputWidth = 100
                 ' The page is initialised only while _cellIndex is still 0, which is set before
                 ' either branch.
@@ -155,8 +155,8 @@ Partial Friend NotInheritable Class ReportBuilder20
                 If Len(_captionText) > 0 Then GoTo L2900
                 If _data.ValidCount > 0 Then
                     ComputeAverages()
-                    If _boxWidth <> 0 Or _boxHeight <> 0 Or _correlationMatrices.SaveResiduals <> 0 Then ComputeSampleMeans()
-                    If _boxHeight <> 0 Then SaveGroupData()
+                    If _showKruskalWallis <> 0 Or _storeGroupData <> 0 Or _correlationMatrices.SaveResiduals <> 0 Then ComputeSampleMeans()
+                    If _storeGroupData <> 0 Then SaveGroupData()
                     ReportSettings.PageLayout.OutputWidth = 100
                     If _cellIndex = 0 Then InitializePage()
                     _reportSection.Ptt.Line1b = _formattedText
@@ -192,28 +192,28 @@ L2900:
         With _notesPanel
             NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(798108))
         End With
-        If _pageHeight <> 0 Then
+        If _showNormalityTests <> 0 Then
             BuildNormalityPage()
             BuildFTestPage()
         End If
 
-        If _fontSize <> 0 Then
+        If _showMeanPlot <> 0 Then
             _reportSection.FirstSectionTitle = 1
             ReportPrinter.WritePictureSection(_endRow, StringTable.GetString(800610), 101, 118, 9,
                 _summaryValues, _rulerCount, _columnHeaders, _rulers, _sectionList, _reportSection)
         End If
 
-        If _alignMode <> 0 Then BuildPageOne()
-        If _pageIndex <> 0 Then BuildSampleTablePage()
-        If _borderWidth <> 0 Then BuildHomogeneityPage()
-        If _labelWidth <> 0 Then
+        If _showPageOne <> 0 Then BuildPageOne()
+        If _showSampleTable <> 0 Then BuildSampleTablePage()
+        If _showHomogeneity <> 0 Then BuildHomogeneityPage()
+        If _showGroupStats <> 0 Then
             WriteSections()
             BuildGroupStatsPage()
         End If
 
-        If _boxWidth <> 0 Then WriteKruskalWallisTest()
+        If _showKruskalWallis <> 0 Then WriteKruskalWallisTest()
         If _sectionEnd = 0 Then WriteSupportVectorReport()
-        If _boxHeight <> 0 Then
+        If _storeGroupData <> 0 Then
             _reportSection.FirstSectionTitle = 1
             ReportPrinter.WritePictureSection(_startRow, StringTable.GetString(806550), 120, 119, 9, _
                 _summaryLabels, _rulerCount, _columnHeaders, _rulers, _sectionList, _reportSection)
@@ -237,16 +237,16 @@ L2900:
     ''' UpdateNotes.
     ''' </summary>
     Private Sub LoadInputParameters()
-        _pageHeight = _chartStyles(12).Values(0)
-        _alignMode = _chartStyles(13).Values(0)
-        _pageIndex = _chartStyles(14).Values(0)
-        _borderWidth = _chartStyles(127).Values(0)
-        _labelWidth = _chartStyles(15).Values(0)
+        _showNormalityTests = _chartStyles(12).Values(0)
+        _showPageOne = _chartStyles(13).Values(0)
+        _showSampleTable = _chartStyles(14).Values(0)
+        _showHomogeneity = _chartStyles(127).Values(0)
+        _showGroupStats = _chartStyles(15).Values(0)
         _colorIndex = _chartStyles(88).Values(0)
 
-        _boxWidth = _chartStyles(16).Values(0)
-        _boxHeight = _chartStyles(17).Values(0)
-        _fontSize = _chartStyles(18).Values(0)
+        _showKruskalWallis = _chartStyles(16).Values(0)
+        _storeGroupData = _chartStyles(17).Values(0)
+        _showMeanPlot = _chartStyles(18).Values(0)
 
         ' Slot numbers are positional, so their order must match the parameter order of
         ' PopulateWorksheet.

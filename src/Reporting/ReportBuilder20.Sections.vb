@@ -144,7 +144,7 @@ Partial Friend NotInheritable Class ReportBuilder20
         HypothesisTests.RunRankedVarianceTest(k, CType(_valueMatrix.Clone, Double(,)), _groupSizes, _fTestThree)
         HypothesisTests.RunEqualVarianceTest(k, CType(_valueMatrix.Clone, Double(,)), _groupSizes, _fTestFour)
 
-        If _fontSize <> 0 Then
+        If _showMeanPlot <> 0 Then
             ReportWriter4.WriteMeanPlot(k, _sampleValues, _columnTitles, ColumnWriter.FormatFactor(_factorLevels(1), _factorIndex, 0), _formattedText, _formattedText, "", _boxPlotData)
             ReportWriter4.ShowPlotForm(FENBEFEN.Enums._FormType.BoxPlotSpread, 0, k, _boxPlotData, _endRow, _summaryValues, "", 0, _notesPanel, False)
         End If

@@ -132,15 +132,15 @@ Partial Friend NotInheritable Class ReportBuilder20
     Dim _lineBuffer As String
     Dim _rulerCount As Integer
     Dim _sectionList(1) As ReportTypes.SectionListType
-    Dim _pageIndex As Integer
-    Dim _pageHeight As Integer
-    Dim _fontSize As Integer
+    Dim _showSampleTable As Integer
+    Dim _showNormalityTests As Integer
+    Dim _showMeanPlot As Integer
     Dim _colorIndex As Integer
-    Dim _alignMode As Integer
-    Dim _labelWidth As Integer
-    Dim _boxWidth As Integer
-    Dim _boxHeight As Integer
-    Dim _borderWidth As Integer
+    Dim _showPageOne As Integer
+    Dim _showGroupStats As Integer
+    Dim _showKruskalWallis As Integer
+    Dim _storeGroupData As Integer
+    Dim _showHomogeneity As Integer
     Dim _chartTitle As String
     Dim _scatterPlotMode As ReportTypes.ScatPlotMakeType
     Dim _lowerBounds() As Double
