@@ -28,14 +28,14 @@ Partial Public NotInheritable Class ARIMA11
 			RowValues = New Object(estrow) {}
 			' No row is printed until Position exceeds ParamCount. For example, ParamCount 3 and
 			' Position 5 give 2.
-			_offsetValue = Position - ParamCount
-			If _offsetValue > 0 Then
+			_chiSquareDf = Position - ParamCount
+			If _chiSquareDf > 0 Then
 				RowValues(1) = Position
-				RowValues(2) = _offsetValue
+				RowValues(2) = _chiSquareDf
 				RowValues(3) = ValueFormatter.FormatValue(_upperBoundValues(Position), StringTable.GetString(894086))
-				_scaleFactor = 1 - NormalDistribution.ChiSquareCdf(_upperBoundValues(Position), _offsetValue)
-				RowValues(4) = ValueFormatter.FormatValue(_scaleFactor, StringTable.GetString(892374))
-				If _scaleFactor < 0.05 Then
+				_chiSquarePValue = 1 - NormalDistribution.ChiSquareCdf(_upperBoundValues(Position), _chiSquareDf)
+				RowValues(4) = ValueFormatter.FormatValue(_chiSquarePValue, StringTable.GetString(892374))
+				If _chiSquarePValue < 0.05 Then
 					RowValues(5) = _labels(64)
 				Else
 					RowValues(5) = _labels(65)
@@ -59,9 +59,9 @@ Partial Public NotInheritable Class ARIMA11
 		ArTerms = New Double(ArTermCount) {}
 		SeasonalArTerms = New Double(SeasonalArTermCount) {}
 		Dim forecastLength As Integer = MathHelper.Max(ForecastHorizon, 1)
-		_marginLeft = forecastLength
-		MaTerms = New Double(_marginLeft) {}
-		ArimaLikelihood.BuildArimaPolynomials(_marginLeft, ArOrder, MaOrder, Differencing, SeasonalDifferencing, SeasonalOrder, SeasonalArOrder, SeasonalMaOrder, ArTermCount, SeasonalArTermCount, CoefficientsA, CoefficientsC, CoefficientsB, CoefficientsD, MaTerms, ArTerms, SeasonalArTerms)
+		_forecastSteps = forecastLength
+		MaTerms = New Double(_forecastSteps) {}
+		ArimaLikelihood.BuildArimaPolynomials(_forecastSteps, ArOrder, MaOrder, Differencing, SeasonalDifferencing, SeasonalOrder, SeasonalArOrder, SeasonalMaOrder, ArTermCount, SeasonalArTermCount, CoefficientsA, CoefficientsC, CoefficientsB, CoefficientsD, MaTerms, ArTerms, SeasonalArTerms)
 		RestoreSeries()
 		FitStart = ObservationCount
 		LagCount = ArTermCount + SeasonalArTermCount + 4
@@ -73,15 +73,15 @@ Partial Public NotInheritable Class ARIMA11
 		ArCoefficients = New Double(StateSize) {}
 		MaCoefficients = New Double(StateSize) {}
 		LagOffset = LagCount + 1
-		For _maxIterations = 1 To FitStart
-			If _maxIterations Mod 100 = 0 Then ProgressReporter.DoEvents()
-			Position = _maxIterations + LagOffset
+		For _fitIndex = 1 To FitStart
+			If _fitIndex Mod 100 = 0 Then ProgressReporter.DoEvents()
+			Position = _fitIndex + LagOffset
 			' The copy is used whenever a mean or drift is fitted. That part is added back to the
 			' forecasts after the recursion.
 			If HasCurrentMean = 1 Or HasDriftTerm = 1 Then
-				WorkSeries(Position) = SeriesCopy(_maxIterations)
+				WorkSeries(Position) = SeriesCopy(_fitIndex)
 			Else
-				WorkSeries(Position) = Series(_maxIterations)
+				WorkSeries(Position) = Series(_fitIndex)
 			End If
 		Next
 
@@ -93,24 +93,24 @@ Partial Public NotInheritable Class ARIMA11
 		End If
 		TotalLength = FitStart + ForecastHorizon
 		Forecasts = New Double(TotalLength) {}
-		For _maxIterations = 1 To TotalLength
-			Position = _maxIterations + LagOffset
+		For _fitIndex = 1 To TotalLength
+			Position = _fitIndex + LagOffset
 			For Index = 1 To ArTermCount
-				_lagOrderFlag = Position - Index
+				_lagPosition = Position - Index
 				' Lags inside the observed range read the working series. Later lags reuse earlier
 				' forecasts, so values beyond FitStart are built one step at a time.
-				If _lagOrderFlag <= FitStart + LagOffset Then
-					Forecasts(_maxIterations) = Forecasts(_maxIterations) + ArTerms(Index) * WorkSeries(_lagOrderFlag)
+				If _lagPosition <= FitStart + LagOffset Then
+					Forecasts(_fitIndex) = Forecasts(_fitIndex) + ArTerms(Index) * WorkSeries(_lagPosition)
 				Else
-					Forecasts(_maxIterations) = Forecasts(_maxIterations) + ArTerms(Index) * Forecasts(_maxIterations - Index)
+					Forecasts(_fitIndex) = Forecasts(_fitIndex) + ArTerms(Index) * Forecasts(_fitIndex - Index)
 				End If
 			Next
 			For Index = 1 To SeasonalArTermCount
-				_lagOrderFlag = Position - Index
+				_lagPosition = Position - Index
 				' Seasonal terms only use the values from the sum-of-squares pass inside the
 				' observed range. Beyond it they add nothing.
-				If _lagOrderFlag <= FitStart + LagOffset Then
-					Forecasts(_maxIterations) = Forecasts(_maxIterations) - SeasonalArTerms(Index) * ArCoefficients(_lagOrderFlag)
+				If _lagPosition <= FitStart + LagOffset Then
+					Forecasts(_fitIndex) = Forecasts(_fitIndex) - SeasonalArTerms(Index) * ArCoefficients(_lagPosition)
 				End If
 			Next
 		Next
@@ -146,30 +146,30 @@ Partial Public NotInheritable Class ARIMA11
 		Residuals = New Double(SampleSize) {}
 		MeanResidual = 0.0
 
-		For _maxIterations = 1 To TotalLength
-			If _maxIterations <= FitStart Then
+		For _fitIndex = 1 To TotalLength
+			If _fitIndex <= FitStart Then
 				' In-sample points use the one-step error. Forecast h steps ahead uses index h =
 				' position - FitStart.
-				UpperBoundSeries(_maxIterations) = Forecasts(_maxIterations) + CriticalValue * VarianceSeries(1)
-				LowerBoundSeries(_maxIterations) = Forecasts(_maxIterations) - CriticalValue * VarianceSeries(1)
+				UpperBoundSeries(_fitIndex) = Forecasts(_fitIndex) + CriticalValue * VarianceSeries(1)
+				LowerBoundSeries(_fitIndex) = Forecasts(_fitIndex) - CriticalValue * VarianceSeries(1)
 			Else
-				UpperBoundSeries(_maxIterations) = Forecasts(_maxIterations) + CriticalValue * VarianceSeries(_maxIterations - FitStart)
-				LowerBoundSeries(_maxIterations) = Forecasts(_maxIterations) - CriticalValue * VarianceSeries(_maxIterations - FitStart)
+				UpperBoundSeries(_fitIndex) = Forecasts(_fitIndex) + CriticalValue * VarianceSeries(_fitIndex - FitStart)
+				LowerBoundSeries(_fitIndex) = Forecasts(_fitIndex) - CriticalValue * VarianceSeries(_fitIndex - FitStart)
 			End If
 			' Bounds are built on the log10 scale and then raised, so this must follow them. The
 			' resulting interval is not symmetric.
 			If UseLogScale = 1 Then
-				Forecasts(_maxIterations) = 10 ^ Forecasts(_maxIterations)
-				LowerBoundSeries(_maxIterations) = 10 ^ LowerBoundSeries(_maxIterations)
-				UpperBoundSeries(_maxIterations) = 10 ^ UpperBoundSeries(_maxIterations)
+				Forecasts(_fitIndex) = 10 ^ Forecasts(_fitIndex)
+				LowerBoundSeries(_fitIndex) = 10 ^ LowerBoundSeries(_fitIndex)
+				UpperBoundSeries(_fitIndex) = 10 ^ UpperBoundSeries(_fitIndex)
 			End If
-			If _maxIterations <= SampleSize Then
+			If _fitIndex <= SampleSize Then
 				If UseLogScale = 1 Then
-					Residuals(_maxIterations) = 10 ^ Series(_maxIterations) - Forecasts(_maxIterations)
+					Residuals(_fitIndex) = 10 ^ Series(_fitIndex) - Forecasts(_fitIndex)
 				Else
-					Residuals(_maxIterations) = Series(_maxIterations) - Forecasts(_maxIterations)
+					Residuals(_fitIndex) = Series(_fitIndex) - Forecasts(_fitIndex)
 				End If
-				MeanResidual += Residuals(_maxIterations)
+				MeanResidual += Residuals(_fitIndex)
 			End If
 		Next
 

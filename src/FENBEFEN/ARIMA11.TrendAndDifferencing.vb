@@ -149,10 +149,10 @@ Partial Public NotInheritable Class ARIMA11
 		LagOffset = LagCount + 1
 		' Data starts at LagOffset+1, leaving LagCount+1 slots below for negative lags. With
 		' LagCount 31 and 100 points, StateSize is 165.
-		For _maxIterations = 1 To FitStart
-			Position = _maxIterations + LagOffset
-			WorkSeries(Position) = SeriesCopy(_maxIterations)
-		Next _maxIterations
+		For _fitIndex = 1 To FitStart
+			Position = _fitIndex + LagOffset
+			WorkSeries(Position) = SeriesCopy(_fitIndex)
+		Next _fitIndex
 		Reporting.ProgressReporter.DoEvents()
 
 		'POPULATE POSSIBLE COEFFICIENTS INTO NAME VECTOR

@@ -12,7 +12,7 @@ Partial Public NotInheritable Class ARIMA11
     Private CurrentForecast As Double
     ''' <summary>
     ''' Visual Basic names are case-insensitive, so StartIndex and _startIndex are separate fields
-    ''' only because of the leading underscore. The same holds for ScaleFactor and _scaleFactor, and
+    ''' only because of the leading underscore. The same holds
     ''' for LagCount and _lagCount. Dropping the underscore from either member of a pair makes the
     ''' names clash at compile time. Writing one name where the other was meant compiles without any
     ''' warning.
@@ -74,19 +74,19 @@ Partial Public NotInheritable Class ARIMA11
     Private ConstantTerm As Double
     Private DriftSlope As Double
     Private DriftValue As Double
-    Private _lagOrderFlag As Integer
+    Private _lagPosition As Integer
     Private TotalLength As Integer
     Private Criterion As Double
-    Private _maxIterations As Integer
+    Private _fitIndex As Integer
     Private LagOffset As Integer
     Private StateSize As Integer
     Private LagCount As Integer
     Private FitStart As Integer
-    Private _marginLeft As Integer
+    Private _forecastSteps As Integer
     Private SeasonalArTermCount As Integer
     Private ArTermCount As Integer
-    Private _scaleFactor As Double
-    Private _offsetValue As Double
+    Private _chiSquarePValue As Double
+    Private _chiSquareDf As Double
     Private ParamCount As Integer
     Private SectionOpened As Integer
     Private ColumnOffset As Integer
