@@ -68,9 +68,9 @@ Namespace Reporting
             'Get cusum specific variables
             '====================================
             _unitSystem = ""
-            ' _lineNumber holds the sheet count and is the bound passed to CountObservations. It
+            ' _numRows holds the sheet count and is the bound passed to CountObservations. It
             ' is re-read before the label variables and later replaced by the observation count.
-            _lineNumber = CellWriter.GetCount()
+            _numRows = CellWriter.GetCount()
             Parameters.InputType = CInt(_annotations(207).ParagraphValues(0))
             _edgeCount = 0
             _statusMessage = ""
@@ -80,14 +80,14 @@ Namespace Reporting
                 Parameters.RespVar = SpecParser.ReadFirstValue(0, _annotations(208).ParagraphValues(0))
                 ReDim _resistanceFactors(1)
                 CellWriter.ReadVariables(_annotations(208).ParagraphValues(0), 0, 0, _titleSize, _resistanceFactors)
-                _fieldWidth = 0
+                _responseRowCount = 0
                 ' When the slot names no variable, RespVar keeps the value from ReadFirstValue and
-                ' _fieldWidth stays 0.
+                ' _responseRowCount stays 0.
                 If _titleSize > 0 Then
                     Parameters.RespVar = _resistanceFactors(1).Var.VarNo
                     Parameters.RespVarFormat = _resistanceFactors(1).Var.Format
                     Parameters.RespVarDataType = _resistanceFactors(1).Var.DataType
-                    _fieldWidth = CellWriter.CountObservations(Parameters.RespVar, _lineNumber)
+                    _responseRowCount = CellWriter.CountObservations(Parameters.RespVar, _numRows)
                     _statusMessage = _resistanceFactors(1).VarName
                 End If
                 Parameters.SubgroupType = CInt(_annotations(225).ParagraphValues(0))
@@ -95,12 +95,12 @@ Namespace Reporting
                     Parameters.SubgroupVar = SpecParser.ReadFirstValue(0, _annotations(209).ParagraphValues(0))
                     ReDim _combinationFactors(1)
                     CellWriter.ReadVariables(_annotations(209).ParagraphValues(0), 0, 0, _subtitleSize, _combinationFactors)
-                    _precision = 0
+                    _subgroupRowCount = 0
                     If _subtitleSize > 0 Then
                         Parameters.SubgroupVar = _combinationFactors(1).Var.VarNo
                         Parameters.SubgroupVarFormat = _combinationFactors(1).Var.Format
                         Parameters.SubgroupVarDataType = _combinationFactors(1).Var.DataType
-                        _precision = CellWriter.CountObservations(Parameters.SubgroupVar, _lineNumber)
+                        _subgroupRowCount = CellWriter.CountObservations(Parameters.SubgroupVar, _numRows)
                     End If
                 Else
                     Parameters.SubgroupSize = CInt(_annotations(211).ParagraphValues(0))
@@ -133,12 +133,12 @@ Namespace Reporting
                     Parameters.KeepRowsCalcOneVar = SpecParser.ReadFirstValue(0, _annotations(217).ParagraphValues(0))
                     ReDim _fatigueFactors(1)
                     CellWriter.ReadVariables(_annotations(217).ParagraphValues(0), 0, 0, _symbolStyle, _fatigueFactors)
-                    _gridCount = 0
+                    _keepRowsOneCount = 0
                     If _symbolStyle > 0 Then
                         Parameters.KeepRowsCalcOneVar = _fatigueFactors(1).Var.VarNo
                         Parameters.KeepRowsCalcOneVarFormat = _fatigueFactors(1).Var.Format
                         Parameters.KeepRowsCalcOneVarDataType = _fatigueFactors(1).Var.DataType
-                        _gridCount = CellWriter.CountObservations(Parameters.KeepRowsCalcOneVar, _lineNumber)
+                        _keepRowsOneCount = CellWriter.CountObservations(Parameters.KeepRowsCalcOneVar, _numRows)
                     End If
                     Parameters.KeepRowsCalcOneVal = CStr(_annotations(218).ParagraphValues(0))
                 End If
@@ -146,12 +146,12 @@ Namespace Reporting
                     Parameters.RemoveRowsCalcOneVar = SpecParser.ReadFirstValue(0, _annotations(219).ParagraphValues(0))
                     ReDim _seismicFactors(1)
                     CellWriter.ReadVariables(_annotations(219).ParagraphValues(0), 0, 0, _colorPalette, _seismicFactors)
-                    _markerCount = 0
+                    _removeRowsOneCount = 0
                     If _colorPalette > 0 Then
                         Parameters.RemoveRowsCalcOneVar = _seismicFactors(1).Var.VarNo
                         Parameters.RemoveRowsCalcOneVarFormat = _seismicFactors(1).Var.Format
                         Parameters.RemoveRowsCalcOneVarDataType = _seismicFactors(1).Var.DataType
-                        _markerCount = CellWriter.CountObservations(Parameters.RemoveRowsCalcOneVar, _lineNumber)
+                        _removeRowsOneCount = CellWriter.CountObservations(Parameters.RemoveRowsCalcOneVar, _numRows)
                     End If
                     Parameters.RemoveRowsCalcOneVal = CStr(_annotations(220).ParagraphValues(0))
                 End If
@@ -201,13 +201,13 @@ Namespace Reporting
                 If Parameters.StagesSpecType = 0 Then
                     Parameters.StageVar = SpecParser.ReadFirstValue(0, _annotations(227).ParagraphValues(0))
                     ReDim _serviceabilityFactors(1)
-                    CellWriter.ReadVariables(_annotations(227).ParagraphValues(0), 0, 0, _legendRows, _serviceabilityFactors)
-                    _fontSize = 0
-                    If _legendRows > 0 Then
+                    CellWriter.ReadVariables(_annotations(227).ParagraphValues(0), 0, 0, _stageVarCount, _serviceabilityFactors)
+                    _stageRowCount = 0
+                    If _stageVarCount > 0 Then
                         Parameters.StageVar = _serviceabilityFactors(1).Var.VarNo
                         Parameters.StageVarFormat = _serviceabilityFactors(1).Var.Format
                         Parameters.StageVarDataType = _serviceabilityFactors(1).Var.DataType
-                        _fontSize = CellWriter.CountObservations(Parameters.StageVar, _lineNumber)
+                        _stageRowCount = CellWriter.CountObservations(Parameters.StageVar, _numRows)
                     End If
                     ' Method 7 means stages come from a stage column. Method 6 is used when stages
                     ' are given any other way.
@@ -221,12 +221,12 @@ Namespace Reporting
                     Parameters.KeepRowsCalcMultVar = SpecParser.ReadFirstValue(0, _annotations(242).ParagraphValues(0))
                     ReDim _thermalFactors(1)
                     CellWriter.ReadVariables(_annotations(242).ParagraphValues(0), 0, 0, _axisStyle, _thermalFactors)
-                    _ticksPerAxis = 0
+                    _keepRowsMultCount = 0
                     If _axisStyle > 0 Then
                         Parameters.KeepRowsCalcMultVar = _thermalFactors(1).Var.VarNo
                         Parameters.KeepRowsCalcMultVarFormat = _thermalFactors(1).Var.Format
                         Parameters.KeepRowsCalcMultVarDataType = _thermalFactors(1).Var.DataType
-                        _ticksPerAxis = CellWriter.CountObservations(Parameters.KeepRowsCalcMultVar, _lineNumber)
+                        _keepRowsMultCount = CellWriter.CountObservations(Parameters.KeepRowsCalcMultVar, _numRows)
                     End If
                     Parameters.KeepRowsCalcMultVal = CStr(_annotations(243).ParagraphValues(0))
                     _unitSystem = StringTable.GetString(920577) & _annotations(242).ParagraphValues(0) & _
@@ -236,12 +236,12 @@ Namespace Reporting
                     Parameters.RemoveRowsCalcMultVar = SpecParser.ReadFirstValue(0, _annotations(244).ParagraphValues(0))
                     ReDim _temperatureFactors(1)
                     CellWriter.ReadVariables(_annotations(244).ParagraphValues(0), 0, 0, _hatchStyle, _temperatureFactors)
-                    _pointIndex = 0
+                    _removeRowsMultCount = 0
                     If _hatchStyle > 0 Then
                         Parameters.RemoveRowsCalcMultVar = _temperatureFactors(1).Var.VarNo
                         Parameters.RemoveRowsCalcMultVarFormat = _temperatureFactors(1).Var.Format
                         Parameters.RemoveRowsCalcMultVarDataType = _temperatureFactors(1).Var.DataType
-                        _pointIndex = CellWriter.CountObservations(Parameters.RemoveRowsCalcMultVar, _lineNumber)
+                        _removeRowsMultCount = CellWriter.CountObservations(Parameters.RemoveRowsCalcMultVar, _numRows)
                     End If
                     Parameters.RemoveRowsCalcMultVal = CStr(_annotations(245).ParagraphValues(0))
                     _unitSystem = StringTable.GetString(920577) & _annotations(244).ParagraphValues(0) & _
@@ -280,8 +280,8 @@ Namespace Reporting
                 ChartCalculator.ReadFixedMean(36, 37, 38, Parameters.FixedMeanInt, Parameters.fixedxbar, _annotations)
                 ChartCalculator.ReadFixedSigma(Stage, 40, 41, _passCount, Parameters.FixedSigma, _annotations)
             Else
-                ChartCalculator.ReadStageValues(1, 36, 37, 38, Parameters.FixedMeanInt, _upperBounds, _lineNumber, _sampleCount, _annotations)
-                ChartCalculator.ReadStageValues(2, Stage, 40, 41, _passCount, _lowerBounds, _lineNumber, _outputIndex, _annotations)
+                ChartCalculator.ReadStageValues(1, 36, 37, 38, Parameters.FixedMeanInt, _upperBounds, _numRows, _sampleCount, _annotations)
+                ChartCalculator.ReadStageValues(2, Stage, 40, 41, _passCount, _lowerBounds, _numRows, _outputIndex, _annotations)
             End If
             ' These keep the first-pass mean setting and Stage, because both are overwritten
             ' before the second pass.
@@ -363,27 +363,27 @@ Namespace Reporting
             '================================
             'get the label variables
             '================================
-            _lineNumber = CellWriter.GetCount()
+            _numRows = CellWriter.GetCount()
             Parameters.LabelVar = SpecParser.ReadFirstValue(0, _annotations(2).ParagraphValues(0))
             ReDim _loadFactors(1)
-            CellWriter.ReadVariables(_annotations(2).ParagraphValues(0), 0, 0, _margin, _loadFactors)
-            _decimalPlaces = 0
-            If _margin > 0 Then
+            CellWriter.ReadVariables(_annotations(2).ParagraphValues(0), 0, 0, _labelVarCount, _loadFactors)
+            _maxRowCount = 0
+            If _labelVarCount > 0 Then
                 Parameters.LabelVar = _loadFactors(1).Var.VarNo
                 Parameters.LabelVarFormat = _loadFactors(1).Var.Format
                 Parameters.LabelVarDataType = _loadFactors(1).Var.DataType
-                _decimalPlaces = CellWriter.CountObservations(Parameters.LabelVar, _lineNumber)
+                _maxRowCount = CellWriter.CountObservations(Parameters.LabelVar, _numRows)
             End If
             'point labels
             Parameters.PointLabelVar = SpecParser.ReadFirstValue(0, _annotations(228).ParagraphValues(0))
             ReDim _partialFactors(1)
             CellWriter.ReadVariables(_annotations(228).ParagraphValues(0), 0, 0, _legendColumns, _partialFactors)
-            _colorIndex = 0
+            _pointLabelRowCount = 0
             If _legendColumns > 0 Then
                 Parameters.PointLabelVar = _partialFactors(1).Var.VarNo
                 Parameters.PointLabelVarFormat = _partialFactors(1).Var.Format
                 Parameters.PointLabelVarDataType = _partialFactors(1).Var.DataType
-                _colorIndex = CellWriter.CountObservations(Parameters.PointLabelVar, _lineNumber)
+                _pointLabelRowCount = CellWriter.CountObservations(Parameters.PointLabelVar, _numRows)
             End If
             '=====================
             ' get response variable
@@ -460,20 +460,20 @@ Namespace Reporting
             _inputHeaders(0) = ""
             ReDim _valueEntries(_labelVarIndex)
             _columnIndex = 0
-            _iterationLimit = 0
+            _listColumnsByName = 0
             ' This loop tracks three things. _columnIndex becomes the highest column number.
-            ' _iterationLimit becomes 1 if any two neighbouring response columns are more than one
-            ' column apart. _decimalPlaces becomes the largest observation count.
+            ' _listColumnsByName becomes 1 if any two neighbouring response columns are more than one
+            ' column apart. _maxRowCount becomes the largest observation count.
             For _rowCount = 1 To _labelVarIndex
                 _axisLabels(_rowCount) = ColumnWriter.FormatFactor(_shearFactors(_rowCount), _pressureIndex, 0)
                 'fill in the value entry with the column's variable
                 _valueEntries(_rowCount) = _shearFactors(_rowCount).Var
                 If _columnIndex < _shearFactors(_rowCount).Var.VarNo Then _columnIndex = _shearFactors(_rowCount).Var.VarNo
                 If _rowCount <= Parameters.NumVars And _rowCount > 1 Then
-                    If Math.Abs(_shearFactors(_rowCount).Var.VarNo - _shearFactors(_rowCount - 1).Var.VarNo) > 1 Then _iterationLimit = 1
+                    If Math.Abs(_shearFactors(_rowCount).Var.VarNo - _shearFactors(_rowCount - 1).Var.VarNo) > 1 Then _listColumnsByName = 1
                 End If
-                _markerSize = CellWriter.CountObservations(_shearFactors(_rowCount).Var.VarNo, _lineNumber)
-                If _markerSize > _decimalPlaces Then _decimalPlaces = _markerSize
+                _columnRowCount = CellWriter.CountObservations(_shearFactors(_rowCount).Var.VarNo, _numRows)
+                If _columnRowCount > _maxRowCount Then _maxRowCount = _columnRowCount
 
                 ProgressReporter.DoEvents()
             Next
@@ -481,18 +481,18 @@ Namespace Reporting
             ' column, replacing the maximum found above.
             If Parameters.InputType = 0 Then
                 If Parameters.SubgroupType = 0 Then
-                    _decimalPlaces = CellWriter.CountObservations(Parameters.SubgroupVar, _lineNumber)
+                    _maxRowCount = CellWriter.CountObservations(Parameters.SubgroupVar, _numRows)
                 Else
-                    _decimalPlaces = CellWriter.CountObservations(Parameters.RespVar, _lineNumber)
+                    _maxRowCount = CellWriter.CountObservations(Parameters.RespVar, _numRows)
                 End If
             End If
-            _lineNumber = _decimalPlaces
+            _numRows = _maxRowCount
             ' A single response column is always listed by name.
-            If Parameters.NumVars = 1 Then _iterationLimit = 1
+            If Parameters.NumVars = 1 Then _listColumnsByName = 1
             If Parameters.InputType = 1 Then
                 ' Columns that are not adjacent are listed one by one. Adjacent columns are shown
                 ' as a first-to-last range.
-                If _iterationLimit = 1 Then
+                If _listColumnsByName = 1 Then
                     'multiple columns
                     For _rowCount = 1 To Parameters.NumVars
                         _statusMessage = _statusMessage & _shearFactors(_rowCount).VarName
@@ -514,7 +514,7 @@ Namespace Reporting
             End If
 
             'set up rows and row start stop count
-            Parameters.NumRows = _lineNumber
+            Parameters.NumRows = _numRows
             Parameters.RowStart = 1
             Parameters.RowStop = Parameters.NumRows
 
@@ -558,12 +558,12 @@ Namespace Reporting
                     Parameters.KeepRowsCalcOneVar = SpecParser.ReadFirstValue(0, _annotations(221).ParagraphValues(0))
                     ReDim _fatigueFactors(1)
                     CellWriter.ReadVariables(_annotations(221).ParagraphValues(0), 0, 0, _symbolStyle, _fatigueFactors)
-                    _gridCount = 0
+                    _keepRowsOneCount = 0
                     If _symbolStyle > 0 Then
                         Parameters.KeepRowsCalcOneVar = _fatigueFactors(1).Var.VarNo
                         Parameters.KeepRowsCalcOneVarFormat = _fatigueFactors(1).Var.Format
                         Parameters.KeepRowsCalcOneVarDataType = _fatigueFactors(1).Var.DataType
-                        _gridCount = CellWriter.CountObservations(Parameters.KeepRowsCalcOneVar, _lineNumber)
+                        _keepRowsOneCount = CellWriter.CountObservations(Parameters.KeepRowsCalcOneVar, _numRows)
                     End If
                     Parameters.KeepRowsCalcOneVal = CStr(_annotations(222).ParagraphValues(0))
                 End If
@@ -571,12 +571,12 @@ Namespace Reporting
                     Parameters.RemoveRowsCalcOneVar = SpecParser.ReadFirstValue(0, _annotations(223).ParagraphValues(0))
                     ReDim _seismicFactors(1)
                     CellWriter.ReadVariables(_annotations(223).ParagraphValues(0), 0, 0, _colorPalette, _seismicFactors)
-                    _markerCount = 0
+                    _removeRowsOneCount = 0
                     If _colorPalette > 0 Then
                         Parameters.RemoveRowsCalcOneVar = _seismicFactors(1).Var.VarNo
                         Parameters.RemoveRowsCalcOneVarFormat = _seismicFactors(1).Var.Format
                         Parameters.RemoveRowsCalcOneVarDataType = _seismicFactors(1).Var.DataType
-                        _markerCount = CellWriter.CountObservations(Parameters.RemoveRowsCalcOneVar, _lineNumber)
+                        _removeRowsOneCount = CellWriter.CountObservations(Parameters.RemoveRowsCalcOneVar, _numRows)
                     End If
                     Parameters.RemoveRowsCalcOneVal = CStr(_annotations(224).ParagraphValues(0))
                 End If
@@ -620,13 +620,13 @@ Namespace Reporting
                 If Parameters.StagesSpecType = 0 Then
                     Parameters.StageVar = SpecParser.ReadFirstValue(0, _annotations(227).ParagraphValues(0))
                     ReDim _serviceabilityFactors(1)
-                    CellWriter.ReadVariables(_annotations(227).ParagraphValues(0), 0, 0, _legendRows, _serviceabilityFactors)
-                    _fontSize = 0
-                    If _legendRows > 0 Then
+                    CellWriter.ReadVariables(_annotations(227).ParagraphValues(0), 0, 0, _stageVarCount, _serviceabilityFactors)
+                    _stageRowCount = 0
+                    If _stageVarCount > 0 Then
                         Parameters.StageVar = _serviceabilityFactors(1).Var.VarNo
                         Parameters.StageVarFormat = _serviceabilityFactors(1).Var.Format
                         Parameters.StageVarDataType = _serviceabilityFactors(1).Var.DataType
-                        _fontSize = CellWriter.CountObservations(Parameters.StageVar, _lineNumber)
+                        _stageRowCount = CellWriter.CountObservations(Parameters.StageVar, _numRows)
                     End If
                     Parameters.CalcRows.Method = 7
                 Else
@@ -637,12 +637,12 @@ Namespace Reporting
                     Parameters.KeepRowsCalcMultVar = SpecParser.ReadFirstValue(0, _annotations(247).ParagraphValues(0))
                     ReDim _thermalFactors(1)
                     CellWriter.ReadVariables(_annotations(247).ParagraphValues(0), 0, 0, _axisStyle, _thermalFactors)
-                    _ticksPerAxis = 0
+                    _keepRowsMultCount = 0
                     If _axisStyle > 0 Then
                         Parameters.KeepRowsCalcMultVar = _thermalFactors(1).Var.VarNo
                         Parameters.KeepRowsCalcMultVarFormat = _thermalFactors(1).Var.Format
                         Parameters.KeepRowsCalcMultVarDataType = _thermalFactors(1).Var.DataType
-                        _ticksPerAxis = CellWriter.CountObservations(Parameters.KeepRowsCalcMultVar, _lineNumber)
+                        _keepRowsMultCount = CellWriter.CountObservations(Parameters.KeepRowsCalcMultVar, _numRows)
                     End If
                     Parameters.KeepRowsCalcMultVal = CStr(_annotations(248).ParagraphValues(0))
                     _unitSystem = StringTable.GetString(920577) & _annotations(247).ParagraphValues(0) & _
@@ -652,12 +652,12 @@ Namespace Reporting
                     Parameters.RemoveRowsCalcMultVar = SpecParser.ReadFirstValue(0, _annotations(249).ParagraphValues(0))
                     ReDim _temperatureFactors(1)
                     CellWriter.ReadVariables(_annotations(249).ParagraphValues(0), 0, 0, _hatchStyle, _temperatureFactors)
-                    _pointIndex = 0
+                    _removeRowsMultCount = 0
                     If _hatchStyle > 0 Then
                         Parameters.RemoveRowsCalcMultVar = _temperatureFactors(1).Var.VarNo
                         Parameters.RemoveRowsCalcMultVarFormat = _temperatureFactors(1).Var.Format
                         Parameters.RemoveRowsCalcMultVarDataType = _temperatureFactors(1).Var.DataType
-                        _pointIndex = CellWriter.CountObservations(Parameters.RemoveRowsCalcMultVar, _lineNumber)
+                        _removeRowsMultCount = CellWriter.CountObservations(Parameters.RemoveRowsCalcMultVar, _numRows)
                     End If
                     Parameters.RemoveRowsCalcMultVal = CStr(_annotations(250).ParagraphValues(0))
                     _unitSystem = StringTable.GetString(920577) & _annotations(249).ParagraphValues(0) & _

@@ -29,7 +29,7 @@ Friend NotInheritable Partial Class ControlChartBuilder
     ''' ReDim'd. Reading Length or an element before that throws NullReferenceException.
     ''' </summary>
     Dim _inputLines() As String
-    Dim _iterationLimit As Integer
+    Dim _listColumnsByName As Integer
     Dim _loadCaseIndex As Integer
     Dim _minStress As Double
     Dim _maxStress As Double
@@ -131,27 +131,27 @@ Friend NotInheritable Partial Class ControlChartBuilder
     Dim _columnIndex As Integer
     Dim _rowIndex As Integer
     Dim _pageNumber As Integer
-    Dim _lineNumber As Integer
+    Dim _numRows As Integer
     Dim _scaleFactor As Double
-    Dim _markerSize As Integer
+    Dim _columnRowCount As Integer
     Dim _matrixPrintOptions As MatrixPrinter.MatPrintType
-    Dim _decimalPlaces As Integer
-    Dim _fieldWidth As Integer
-    Dim _precision As Integer
-    Dim _colorIndex As Integer
-    Dim _fontSize As Integer
+    Dim _maxRowCount As Integer
+    Dim _responseRowCount As Integer
+    Dim _subgroupRowCount As Integer
+    Dim _pointLabelRowCount As Integer
+    Dim _stageRowCount As Integer
     Dim _lineStyle As Integer
     Dim _labelTexts2() As String
     Dim SubgroupIndex As Integer
     Dim Label As String
     Dim LowLimit As Double
     Dim UpLimit As Double
-    Dim _gridCount As Integer
-    Dim _markerCount As Integer
+    Dim _keepRowsOneCount As Integer
+    Dim _removeRowsOneCount As Integer
     Dim _seriesCount As Integer
     Dim _barCount As Integer
-    Dim _ticksPerAxis As Integer
-    Dim _pointIndex As Integer
+    Dim _keepRowsMultCount As Integer
+    Dim _removeRowsMultCount As Integer
     Dim _dataStart As Integer
     Dim _dataEnd As Integer
     Dim _dataLength As Integer
@@ -159,7 +159,7 @@ Friend NotInheritable Partial Class ControlChartBuilder
     Dim _hatchSpacings() As Double
     Dim _chartWidth As Integer
     Dim SubgroupCount As Integer
-    Dim _margin As Integer
+    Dim _labelVarCount As Integer
     Dim _plotLeft As Integer
     Dim _plotTop As Integer
     Dim _plotRight As Integer
@@ -169,7 +169,7 @@ Friend NotInheritable Partial Class ControlChartBuilder
     Dim _titleSize As Integer
     Dim _subtitleSize As Integer
     Dim _legendColumns As Integer
-    Dim _legendRows As Integer
+    Dim _stageVarCount As Integer
     Dim _symbolSize As Integer
     Dim _symbolStyle As Integer
     Dim _colorPalette As Integer
