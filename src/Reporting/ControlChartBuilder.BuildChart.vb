@@ -616,8 +616,8 @@ Partial Friend NotInheritable Class ControlChartBuilder
 							_sectionStresses(CurrentSubgroup, 1) = (_rotations(CurrentSubgroup) - _forceVector(CurrentSubgroup) * _forceVector(CurrentSubgroup) * _displacements(CurrentSubgroup)) / (_displacements(CurrentSubgroup) - 1.0#)
 							If _sectionStresses(CurrentSubgroup, 1) < 0.0# Then _sectionStresses(CurrentSubgroup, 1) = 0.0#
 							_sectionStresses(CurrentSubgroup, 1) = Math.Sqrt(_sectionStresses(CurrentSubgroup, 1))
-							_loadFactor = NormalDistribution.GetC4(_displacements(CurrentSubgroup))
-							_momentMatrix(CurrentSubgroup, 1) = _sectionStresses(CurrentSubgroup, 1) / _loadFactor
+							_c4Factor = NormalDistribution.GetC4(_displacements(CurrentSubgroup))
+							_momentMatrix(CurrentSubgroup, 1) = _sectionStresses(CurrentSubgroup, 1) / _c4Factor
 						End If
 					End If
 				End If

@@ -78,28 +78,28 @@ Namespace Reporting
             ' subgroup column or from a fixed size.
             If Parameters.InputType = 0 Then
                 Parameters.RespVar = SpecParser.ReadFirstValue(0, _annotations(208).ParagraphValues(0))
-                ReDim _resistanceFactors(1)
-                CellWriter.ReadVariables(_annotations(208).ParagraphValues(0), 0, 0, _titleSize, _resistanceFactors)
+                ReDim _responseFactors(1)
+                CellWriter.ReadVariables(_annotations(208).ParagraphValues(0), 0, 0, _responseVarCount, _responseFactors)
                 _responseRowCount = 0
                 ' When the slot names no variable, RespVar keeps the value from ReadFirstValue and
                 ' _responseRowCount stays 0.
-                If _titleSize > 0 Then
-                    Parameters.RespVar = _resistanceFactors(1).Var.VarNo
-                    Parameters.RespVarFormat = _resistanceFactors(1).Var.Format
-                    Parameters.RespVarDataType = _resistanceFactors(1).Var.DataType
+                If _responseVarCount > 0 Then
+                    Parameters.RespVar = _responseFactors(1).Var.VarNo
+                    Parameters.RespVarFormat = _responseFactors(1).Var.Format
+                    Parameters.RespVarDataType = _responseFactors(1).Var.DataType
                     _responseRowCount = CellWriter.CountObservations(Parameters.RespVar, _numRows)
-                    _statusMessage = _resistanceFactors(1).VarName
+                    _statusMessage = _responseFactors(1).VarName
                 End If
                 Parameters.SubgroupType = CInt(_annotations(225).ParagraphValues(0))
                 If Parameters.SubgroupType = 0 Then
                     Parameters.SubgroupVar = SpecParser.ReadFirstValue(0, _annotations(209).ParagraphValues(0))
-                    ReDim _combinationFactors(1)
-                    CellWriter.ReadVariables(_annotations(209).ParagraphValues(0), 0, 0, _subtitleSize, _combinationFactors)
+                    ReDim _subgroupFactors(1)
+                    CellWriter.ReadVariables(_annotations(209).ParagraphValues(0), 0, 0, _subgroupVarCount, _subgroupFactors)
                     _subgroupRowCount = 0
-                    If _subtitleSize > 0 Then
-                        Parameters.SubgroupVar = _combinationFactors(1).Var.VarNo
-                        Parameters.SubgroupVarFormat = _combinationFactors(1).Var.Format
-                        Parameters.SubgroupVarDataType = _combinationFactors(1).Var.DataType
+                    If _subgroupVarCount > 0 Then
+                        Parameters.SubgroupVar = _subgroupFactors(1).Var.VarNo
+                        Parameters.SubgroupVarFormat = _subgroupFactors(1).Var.Format
+                        Parameters.SubgroupVarDataType = _subgroupFactors(1).Var.DataType
                         _subgroupRowCount = CellWriter.CountObservations(Parameters.SubgroupVar, _numRows)
                     End If
                 Else
@@ -131,26 +131,26 @@ Namespace Reporting
                 ' removes them (slots 219/220).
                 If Parameters.CalcRows.Method = 4 Then
                     Parameters.KeepRowsCalcOneVar = SpecParser.ReadFirstValue(0, _annotations(217).ParagraphValues(0))
-                    ReDim _fatigueFactors(1)
-                    CellWriter.ReadVariables(_annotations(217).ParagraphValues(0), 0, 0, _symbolStyle, _fatigueFactors)
+                    ReDim _keepRowsOneFactors(1)
+                    CellWriter.ReadVariables(_annotations(217).ParagraphValues(0), 0, 0, _keepRowsOneVarCount, _keepRowsOneFactors)
                     _keepRowsOneCount = 0
-                    If _symbolStyle > 0 Then
-                        Parameters.KeepRowsCalcOneVar = _fatigueFactors(1).Var.VarNo
-                        Parameters.KeepRowsCalcOneVarFormat = _fatigueFactors(1).Var.Format
-                        Parameters.KeepRowsCalcOneVarDataType = _fatigueFactors(1).Var.DataType
+                    If _keepRowsOneVarCount > 0 Then
+                        Parameters.KeepRowsCalcOneVar = _keepRowsOneFactors(1).Var.VarNo
+                        Parameters.KeepRowsCalcOneVarFormat = _keepRowsOneFactors(1).Var.Format
+                        Parameters.KeepRowsCalcOneVarDataType = _keepRowsOneFactors(1).Var.DataType
                         _keepRowsOneCount = CellWriter.CountObservations(Parameters.KeepRowsCalcOneVar, _numRows)
                     End If
                     Parameters.KeepRowsCalcOneVal = CStr(_annotations(218).ParagraphValues(0))
                 End If
                 If Parameters.CalcRows.Method = 5 Then
                     Parameters.RemoveRowsCalcOneVar = SpecParser.ReadFirstValue(0, _annotations(219).ParagraphValues(0))
-                    ReDim _seismicFactors(1)
-                    CellWriter.ReadVariables(_annotations(219).ParagraphValues(0), 0, 0, _colorPalette, _seismicFactors)
+                    ReDim _removeRowsOneFactors(1)
+                    CellWriter.ReadVariables(_annotations(219).ParagraphValues(0), 0, 0, _removeRowsOneVarCount, _removeRowsOneFactors)
                     _removeRowsOneCount = 0
-                    If _colorPalette > 0 Then
-                        Parameters.RemoveRowsCalcOneVar = _seismicFactors(1).Var.VarNo
-                        Parameters.RemoveRowsCalcOneVarFormat = _seismicFactors(1).Var.Format
-                        Parameters.RemoveRowsCalcOneVarDataType = _seismicFactors(1).Var.DataType
+                    If _removeRowsOneVarCount > 0 Then
+                        Parameters.RemoveRowsCalcOneVar = _removeRowsOneFactors(1).Var.VarNo
+                        Parameters.RemoveRowsCalcOneVarFormat = _removeRowsOneFactors(1).Var.Format
+                        Parameters.RemoveRowsCalcOneVarDataType = _removeRowsOneFactors(1).Var.DataType
                         _removeRowsOneCount = CellWriter.CountObservations(Parameters.RemoveRowsCalcOneVar, _numRows)
                     End If
                     Parameters.RemoveRowsCalcOneVal = CStr(_annotations(220).ParagraphValues(0))
@@ -200,13 +200,13 @@ Namespace Reporting
                 Parameters.CalcRows.RowKeepMethod = CInt(_annotations(241).ParagraphValues(0)) '0 = nop, 1 = keep, 2 = remove
                 If Parameters.StagesSpecType = 0 Then
                     Parameters.StageVar = SpecParser.ReadFirstValue(0, _annotations(227).ParagraphValues(0))
-                    ReDim _serviceabilityFactors(1)
-                    CellWriter.ReadVariables(_annotations(227).ParagraphValues(0), 0, 0, _stageVarCount, _serviceabilityFactors)
+                    ReDim _stageFactors(1)
+                    CellWriter.ReadVariables(_annotations(227).ParagraphValues(0), 0, 0, _stageVarCount, _stageFactors)
                     _stageRowCount = 0
                     If _stageVarCount > 0 Then
-                        Parameters.StageVar = _serviceabilityFactors(1).Var.VarNo
-                        Parameters.StageVarFormat = _serviceabilityFactors(1).Var.Format
-                        Parameters.StageVarDataType = _serviceabilityFactors(1).Var.DataType
+                        Parameters.StageVar = _stageFactors(1).Var.VarNo
+                        Parameters.StageVarFormat = _stageFactors(1).Var.Format
+                        Parameters.StageVarDataType = _stageFactors(1).Var.DataType
                         _stageRowCount = CellWriter.CountObservations(Parameters.StageVar, _numRows)
                     End If
                     ' Method 7 means stages come from a stage column. Method 6 is used when stages
@@ -219,13 +219,13 @@ Namespace Reporting
                 _unitSystem = StringTable.GetString(987129)
                 If Parameters.CalcRows.RowKeepMethod = 1 Then 'keep
                     Parameters.KeepRowsCalcMultVar = SpecParser.ReadFirstValue(0, _annotations(242).ParagraphValues(0))
-                    ReDim _thermalFactors(1)
-                    CellWriter.ReadVariables(_annotations(242).ParagraphValues(0), 0, 0, _axisStyle, _thermalFactors)
+                    ReDim _keepRowsMultFactors(1)
+                    CellWriter.ReadVariables(_annotations(242).ParagraphValues(0), 0, 0, _keepRowsMultVarCount, _keepRowsMultFactors)
                     _keepRowsMultCount = 0
-                    If _axisStyle > 0 Then
-                        Parameters.KeepRowsCalcMultVar = _thermalFactors(1).Var.VarNo
-                        Parameters.KeepRowsCalcMultVarFormat = _thermalFactors(1).Var.Format
-                        Parameters.KeepRowsCalcMultVarDataType = _thermalFactors(1).Var.DataType
+                    If _keepRowsMultVarCount > 0 Then
+                        Parameters.KeepRowsCalcMultVar = _keepRowsMultFactors(1).Var.VarNo
+                        Parameters.KeepRowsCalcMultVarFormat = _keepRowsMultFactors(1).Var.Format
+                        Parameters.KeepRowsCalcMultVarDataType = _keepRowsMultFactors(1).Var.DataType
                         _keepRowsMultCount = CellWriter.CountObservations(Parameters.KeepRowsCalcMultVar, _numRows)
                     End If
                     Parameters.KeepRowsCalcMultVal = CStr(_annotations(243).ParagraphValues(0))
@@ -234,13 +234,13 @@ Namespace Reporting
                 End If
                 If Parameters.CalcRows.RowKeepMethod = 2 Then 'remove
                     Parameters.RemoveRowsCalcMultVar = SpecParser.ReadFirstValue(0, _annotations(244).ParagraphValues(0))
-                    ReDim _temperatureFactors(1)
-                    CellWriter.ReadVariables(_annotations(244).ParagraphValues(0), 0, 0, _hatchStyle, _temperatureFactors)
+                    ReDim _removeRowsMultFactors(1)
+                    CellWriter.ReadVariables(_annotations(244).ParagraphValues(0), 0, 0, _removeRowsMultVarCount, _removeRowsMultFactors)
                     _removeRowsMultCount = 0
-                    If _hatchStyle > 0 Then
-                        Parameters.RemoveRowsCalcMultVar = _temperatureFactors(1).Var.VarNo
-                        Parameters.RemoveRowsCalcMultVarFormat = _temperatureFactors(1).Var.Format
-                        Parameters.RemoveRowsCalcMultVarDataType = _temperatureFactors(1).Var.DataType
+                    If _removeRowsMultVarCount > 0 Then
+                        Parameters.RemoveRowsCalcMultVar = _removeRowsMultFactors(1).Var.VarNo
+                        Parameters.RemoveRowsCalcMultVarFormat = _removeRowsMultFactors(1).Var.Format
+                        Parameters.RemoveRowsCalcMultVarDataType = _removeRowsMultFactors(1).Var.DataType
                         _removeRowsMultCount = CellWriter.CountObservations(Parameters.RemoveRowsCalcMultVar, _numRows)
                     End If
                     Parameters.RemoveRowsCalcMultVal = CStr(_annotations(245).ParagraphValues(0))
@@ -358,31 +358,31 @@ Namespace Reporting
 
             ' 2π.
             _stdDeviation = 6.28318530717958
-            _pressureIndex = CInt(_annotations(44).ParagraphValues(0))
+            _nameOption = CInt(_annotations(44).ParagraphValues(0))
 
             '================================
             'get the label variables
             '================================
             _numRows = CellWriter.GetCount()
             Parameters.LabelVar = SpecParser.ReadFirstValue(0, _annotations(2).ParagraphValues(0))
-            ReDim _loadFactors(1)
-            CellWriter.ReadVariables(_annotations(2).ParagraphValues(0), 0, 0, _labelVarCount, _loadFactors)
+            ReDim _labelFactors(1)
+            CellWriter.ReadVariables(_annotations(2).ParagraphValues(0), 0, 0, _labelVarCount, _labelFactors)
             _maxRowCount = 0
             If _labelVarCount > 0 Then
-                Parameters.LabelVar = _loadFactors(1).Var.VarNo
-                Parameters.LabelVarFormat = _loadFactors(1).Var.Format
-                Parameters.LabelVarDataType = _loadFactors(1).Var.DataType
+                Parameters.LabelVar = _labelFactors(1).Var.VarNo
+                Parameters.LabelVarFormat = _labelFactors(1).Var.Format
+                Parameters.LabelVarDataType = _labelFactors(1).Var.DataType
                 _maxRowCount = CellWriter.CountObservations(Parameters.LabelVar, _numRows)
             End If
             'point labels
             Parameters.PointLabelVar = SpecParser.ReadFirstValue(0, _annotations(228).ParagraphValues(0))
-            ReDim _partialFactors(1)
-            CellWriter.ReadVariables(_annotations(228).ParagraphValues(0), 0, 0, _legendColumns, _partialFactors)
+            ReDim _pointLabelFactors(1)
+            CellWriter.ReadVariables(_annotations(228).ParagraphValues(0), 0, 0, _pointLabelVarCount, _pointLabelFactors)
             _pointLabelRowCount = 0
-            If _legendColumns > 0 Then
-                Parameters.PointLabelVar = _partialFactors(1).Var.VarNo
-                Parameters.PointLabelVarFormat = _partialFactors(1).Var.Format
-                Parameters.PointLabelVarDataType = _partialFactors(1).Var.DataType
+            If _pointLabelVarCount > 0 Then
+                Parameters.PointLabelVar = _pointLabelFactors(1).Var.VarNo
+                Parameters.PointLabelVarFormat = _pointLabelFactors(1).Var.Format
+                Parameters.PointLabelVarDataType = _pointLabelFactors(1).Var.DataType
                 _pointLabelRowCount = CellWriter.CountObservations(Parameters.PointLabelVar, _numRows)
             End If
             '=====================
@@ -390,9 +390,9 @@ Namespace Reporting
             '=====================
             If Parameters.InputType = 1 Then
                 If _edgeCount = 1 Then
-                    CellWriter.ReadVariables(_annotations(208).ParagraphValues(0), 0, 0, Parameters.NumVars, _shearFactors)
+                    CellWriter.ReadVariables(_annotations(208).ParagraphValues(0), 0, 0, Parameters.NumVars, _responseColumnFactors)
                 Else
-                    CellWriter.ReadVariables(_annotations(1).ParagraphValues(0), 0, 0, Parameters.NumVars, _shearFactors)
+                    CellWriter.ReadVariables(_annotations(1).ParagraphValues(0), 0, 0, Parameters.NumVars, _responseColumnFactors)
                 End If
                 If Parameters.NumVars < 1 Then
                     _errorMessage = Captions(37)
@@ -437,8 +437,8 @@ Namespace Reporting
                 CellWriter.GetVariableInfo(ImportModels.ChartColumnCodes.FormatDefinition, Parameters.LabelVar, _variableInfo)
                 _labelVarIndex = Parameters.NumVars + 1
                 _sequenceNumber = _labelVarIndex
-                ReDim Preserve _shearFactors(_labelVarIndex)
-                _shearFactors(_labelVarIndex) = _loadFactors(1)
+                ReDim Preserve _responseColumnFactors(_labelVarIndex)
+                _responseColumnFactors(_labelVarIndex) = _labelFactors(1)
             Else
                 _labelVarIndex = Parameters.NumVars
             End If
@@ -448,8 +448,8 @@ Namespace Reporting
                 CellWriter.GetVariableInfo(ImportModels.ChartColumnCodes.FormatDefinition, Parameters.PointLabelVar, _variableInfo)
                 _labelVarIndex = Parameters.NumVars + 2
                 _mode = _labelVarIndex
-                ReDim Preserve _shearFactors(_labelVarIndex)
-                _shearFactors(_labelVarIndex) = _partialFactors(1)
+                ReDim Preserve _responseColumnFactors(_labelVarIndex)
+                _responseColumnFactors(_labelVarIndex) = _pointLabelFactors(1)
             End If
 
             '=================================
@@ -465,14 +465,14 @@ Namespace Reporting
             ' _listColumnsByName becomes 1 if any two neighbouring response columns are more than one
             ' column apart. _maxRowCount becomes the largest observation count.
             For _rowCount = 1 To _labelVarIndex
-                _axisLabels(_rowCount) = ColumnWriter.FormatFactor(_shearFactors(_rowCount), _pressureIndex, 0)
+                _axisLabels(_rowCount) = ColumnWriter.FormatFactor(_responseColumnFactors(_rowCount), _nameOption, 0)
                 'fill in the value entry with the column's variable
-                _valueEntries(_rowCount) = _shearFactors(_rowCount).Var
-                If _columnIndex < _shearFactors(_rowCount).Var.VarNo Then _columnIndex = _shearFactors(_rowCount).Var.VarNo
+                _valueEntries(_rowCount) = _responseColumnFactors(_rowCount).Var
+                If _columnIndex < _responseColumnFactors(_rowCount).Var.VarNo Then _columnIndex = _responseColumnFactors(_rowCount).Var.VarNo
                 If _rowCount <= Parameters.NumVars And _rowCount > 1 Then
-                    If Math.Abs(_shearFactors(_rowCount).Var.VarNo - _shearFactors(_rowCount - 1).Var.VarNo) > 1 Then _listColumnsByName = 1
+                    If Math.Abs(_responseColumnFactors(_rowCount).Var.VarNo - _responseColumnFactors(_rowCount - 1).Var.VarNo) > 1 Then _listColumnsByName = 1
                 End If
-                _columnRowCount = CellWriter.CountObservations(_shearFactors(_rowCount).Var.VarNo, _numRows)
+                _columnRowCount = CellWriter.CountObservations(_responseColumnFactors(_rowCount).Var.VarNo, _numRows)
                 If _columnRowCount > _maxRowCount Then _maxRowCount = _columnRowCount
 
                 ProgressReporter.DoEvents()
@@ -495,12 +495,12 @@ Namespace Reporting
                 If _listColumnsByName = 1 Then
                     'multiple columns
                     For _rowCount = 1 To Parameters.NumVars
-                        _statusMessage = _statusMessage & _shearFactors(_rowCount).VarName
+                        _statusMessage = _statusMessage & _responseColumnFactors(_rowCount).VarName
                         If _rowCount < Parameters.NumVars Then _statusMessage = _statusMessage & StringTable.GetString(37148)
                     Next
                 Else
-                    _statusMessage = _shearFactors(1).VarName & StringTable.GetString(1743) & _
-                                     _shearFactors(Parameters.NumVars).VarName
+                    _statusMessage = _responseColumnFactors(1).VarName & StringTable.GetString(1743) & _
+                                     _responseColumnFactors(Parameters.NumVars).VarName
                 End If
             End If
 
@@ -556,26 +556,26 @@ Namespace Reporting
             If Parameters.StageType = 0 Then 'Calc rows method
                 If Parameters.CalcRows.Method = 4 Then
                     Parameters.KeepRowsCalcOneVar = SpecParser.ReadFirstValue(0, _annotations(221).ParagraphValues(0))
-                    ReDim _fatigueFactors(1)
-                    CellWriter.ReadVariables(_annotations(221).ParagraphValues(0), 0, 0, _symbolStyle, _fatigueFactors)
+                    ReDim _keepRowsOneFactors(1)
+                    CellWriter.ReadVariables(_annotations(221).ParagraphValues(0), 0, 0, _keepRowsOneVarCount, _keepRowsOneFactors)
                     _keepRowsOneCount = 0
-                    If _symbolStyle > 0 Then
-                        Parameters.KeepRowsCalcOneVar = _fatigueFactors(1).Var.VarNo
-                        Parameters.KeepRowsCalcOneVarFormat = _fatigueFactors(1).Var.Format
-                        Parameters.KeepRowsCalcOneVarDataType = _fatigueFactors(1).Var.DataType
+                    If _keepRowsOneVarCount > 0 Then
+                        Parameters.KeepRowsCalcOneVar = _keepRowsOneFactors(1).Var.VarNo
+                        Parameters.KeepRowsCalcOneVarFormat = _keepRowsOneFactors(1).Var.Format
+                        Parameters.KeepRowsCalcOneVarDataType = _keepRowsOneFactors(1).Var.DataType
                         _keepRowsOneCount = CellWriter.CountObservations(Parameters.KeepRowsCalcOneVar, _numRows)
                     End If
                     Parameters.KeepRowsCalcOneVal = CStr(_annotations(222).ParagraphValues(0))
                 End If
                 If Parameters.CalcRows.Method = 5 Then
                     Parameters.RemoveRowsCalcOneVar = SpecParser.ReadFirstValue(0, _annotations(223).ParagraphValues(0))
-                    ReDim _seismicFactors(1)
-                    CellWriter.ReadVariables(_annotations(223).ParagraphValues(0), 0, 0, _colorPalette, _seismicFactors)
+                    ReDim _removeRowsOneFactors(1)
+                    CellWriter.ReadVariables(_annotations(223).ParagraphValues(0), 0, 0, _removeRowsOneVarCount, _removeRowsOneFactors)
                     _removeRowsOneCount = 0
-                    If _colorPalette > 0 Then
-                        Parameters.RemoveRowsCalcOneVar = _seismicFactors(1).Var.VarNo
-                        Parameters.RemoveRowsCalcOneVarFormat = _seismicFactors(1).Var.Format
-                        Parameters.RemoveRowsCalcOneVarDataType = _seismicFactors(1).Var.DataType
+                    If _removeRowsOneVarCount > 0 Then
+                        Parameters.RemoveRowsCalcOneVar = _removeRowsOneFactors(1).Var.VarNo
+                        Parameters.RemoveRowsCalcOneVarFormat = _removeRowsOneFactors(1).Var.Format
+                        Parameters.RemoveRowsCalcOneVarDataType = _removeRowsOneFactors(1).Var.DataType
                         _removeRowsOneCount = CellWriter.CountObservations(Parameters.RemoveRowsCalcOneVar, _numRows)
                     End If
                     Parameters.RemoveRowsCalcOneVal = CStr(_annotations(224).ParagraphValues(0))
@@ -619,13 +619,13 @@ Namespace Reporting
                 Parameters.CalcRows.RowKeepMethod = CInt(_annotations(246).ParagraphValues(0)) '0 = nop, 1 = keep, 2 = remove
                 If Parameters.StagesSpecType = 0 Then
                     Parameters.StageVar = SpecParser.ReadFirstValue(0, _annotations(227).ParagraphValues(0))
-                    ReDim _serviceabilityFactors(1)
-                    CellWriter.ReadVariables(_annotations(227).ParagraphValues(0), 0, 0, _stageVarCount, _serviceabilityFactors)
+                    ReDim _stageFactors(1)
+                    CellWriter.ReadVariables(_annotations(227).ParagraphValues(0), 0, 0, _stageVarCount, _stageFactors)
                     _stageRowCount = 0
                     If _stageVarCount > 0 Then
-                        Parameters.StageVar = _serviceabilityFactors(1).Var.VarNo
-                        Parameters.StageVarFormat = _serviceabilityFactors(1).Var.Format
-                        Parameters.StageVarDataType = _serviceabilityFactors(1).Var.DataType
+                        Parameters.StageVar = _stageFactors(1).Var.VarNo
+                        Parameters.StageVarFormat = _stageFactors(1).Var.Format
+                        Parameters.StageVarDataType = _stageFactors(1).Var.DataType
                         _stageRowCount = CellWriter.CountObservations(Parameters.StageVar, _numRows)
                     End If
                     Parameters.CalcRows.Method = 7
@@ -635,13 +635,13 @@ Namespace Reporting
                 _unitSystem = StringTable.GetString(987129)
                 If Parameters.CalcRows.RowKeepMethod = 1 Then 'keep
                     Parameters.KeepRowsCalcMultVar = SpecParser.ReadFirstValue(0, _annotations(247).ParagraphValues(0))
-                    ReDim _thermalFactors(1)
-                    CellWriter.ReadVariables(_annotations(247).ParagraphValues(0), 0, 0, _axisStyle, _thermalFactors)
+                    ReDim _keepRowsMultFactors(1)
+                    CellWriter.ReadVariables(_annotations(247).ParagraphValues(0), 0, 0, _keepRowsMultVarCount, _keepRowsMultFactors)
                     _keepRowsMultCount = 0
-                    If _axisStyle > 0 Then
-                        Parameters.KeepRowsCalcMultVar = _thermalFactors(1).Var.VarNo
-                        Parameters.KeepRowsCalcMultVarFormat = _thermalFactors(1).Var.Format
-                        Parameters.KeepRowsCalcMultVarDataType = _thermalFactors(1).Var.DataType
+                    If _keepRowsMultVarCount > 0 Then
+                        Parameters.KeepRowsCalcMultVar = _keepRowsMultFactors(1).Var.VarNo
+                        Parameters.KeepRowsCalcMultVarFormat = _keepRowsMultFactors(1).Var.Format
+                        Parameters.KeepRowsCalcMultVarDataType = _keepRowsMultFactors(1).Var.DataType
                         _keepRowsMultCount = CellWriter.CountObservations(Parameters.KeepRowsCalcMultVar, _numRows)
                     End If
                     Parameters.KeepRowsCalcMultVal = CStr(_annotations(248).ParagraphValues(0))
@@ -650,13 +650,13 @@ Namespace Reporting
                 End If
                 If Parameters.CalcRows.RowKeepMethod = 2 Then 'remove
                     Parameters.RemoveRowsCalcMultVar = SpecParser.ReadFirstValue(0, _annotations(249).ParagraphValues(0))
-                    ReDim _temperatureFactors(1)
-                    CellWriter.ReadVariables(_annotations(249).ParagraphValues(0), 0, 0, _hatchStyle, _temperatureFactors)
+                    ReDim _removeRowsMultFactors(1)
+                    CellWriter.ReadVariables(_annotations(249).ParagraphValues(0), 0, 0, _removeRowsMultVarCount, _removeRowsMultFactors)
                     _removeRowsMultCount = 0
-                    If _hatchStyle > 0 Then
-                        Parameters.RemoveRowsCalcMultVar = _temperatureFactors(1).Var.VarNo
-                        Parameters.RemoveRowsCalcMultVarFormat = _temperatureFactors(1).Var.Format
-                        Parameters.RemoveRowsCalcMultVarDataType = _temperatureFactors(1).Var.DataType
+                    If _removeRowsMultVarCount > 0 Then
+                        Parameters.RemoveRowsCalcMultVar = _removeRowsMultFactors(1).Var.VarNo
+                        Parameters.RemoveRowsCalcMultVarFormat = _removeRowsMultFactors(1).Var.Format
+                        Parameters.RemoveRowsCalcMultVarDataType = _removeRowsMultFactors(1).Var.DataType
                         _removeRowsMultCount = CellWriter.CountObservations(Parameters.RemoveRowsCalcMultVar, _numRows)
                     End If
                     Parameters.RemoveRowsCalcMultVal = CStr(_annotations(250).ParagraphValues(0))

@@ -11,7 +11,7 @@ Friend NotInheritable Partial Class ControlChartBuilder
     Dim _beamHeight As Double
     Dim _breakParameters As ReportTypes.BreakParmType
     Dim _pointCount As Integer
-    Dim _loadFactor As Double
+    Dim _c4Factor As Double
     Dim PreviousMean As Double
     Dim CurrentMean As Double
     Dim AdjustedMean As Double
@@ -102,18 +102,18 @@ Friend NotInheritable Partial Class ControlChartBuilder
     Dim _selectedIndex As Integer
     Dim _dynamicFactor As Double
     Dim _staticFactor As Double
-    Dim _loadFactors() As Factors.FactorType
-    Dim _resistanceFactors() As Factors.FactorType
-    Dim _combinationFactors() As Factors.FactorType
-    Dim _partialFactors() As Factors.FactorType
-    Dim _serviceabilityFactors() As Factors.FactorType
+    Dim _labelFactors() As Factors.FactorType
+    Dim _responseFactors() As Factors.FactorType
+    Dim _subgroupFactors() As Factors.FactorType
+    Dim _pointLabelFactors() As Factors.FactorType
+    Dim _stageFactors() As Factors.FactorType
     Dim _ultimateFactors() As Factors.FactorType
-    Dim _fatigueFactors() As Factors.FactorType
-    Dim _seismicFactors() As Factors.FactorType
+    Dim _keepRowsOneFactors() As Factors.FactorType
+    Dim _removeRowsOneFactors() As Factors.FactorType
     Dim _windFactors() As Factors.FactorType
     Dim _snowFactors() As Factors.FactorType
-    Dim _thermalFactors() As Factors.FactorType
-    Dim _temperatureFactors() As Factors.FactorType
+    Dim _keepRowsMultFactors() As Factors.FactorType
+    Dim _removeRowsMultFactors() As Factors.FactorType
     Dim _impactFactors() As Factors.FactorType
     Dim _dynamicLoadFactors() As Factors.FactorType
     Dim _bendingStiffness As Double
@@ -166,17 +166,17 @@ Friend NotInheritable Partial Class ControlChartBuilder
     Dim _plotBottom As Integer
     Dim _tickLength As Integer
     Dim _labelOffset As Integer
-    Dim _titleSize As Integer
-    Dim _subtitleSize As Integer
-    Dim _legendColumns As Integer
+    Dim _responseVarCount As Integer
+    Dim _subgroupVarCount As Integer
+    Dim _pointLabelVarCount As Integer
     Dim _stageVarCount As Integer
     Dim _symbolSize As Integer
-    Dim _symbolStyle As Integer
-    Dim _colorPalette As Integer
+    Dim _keepRowsOneVarCount As Integer
+    Dim _removeRowsOneVarCount As Integer
     Dim _lineWidth As Integer
     Dim _gridStyle As Integer
-    Dim _axisStyle As Integer
-    Dim _hatchStyle As Integer
+    Dim _keepRowsMultVarCount As Integer
+    Dim _removeRowsMultVarCount As Integer
     Dim _fillStyle As Integer
     Dim _borderStyle As Integer
     Dim IsValidRow As Boolean
@@ -293,8 +293,8 @@ Friend NotInheritable Partial Class ControlChartBuilder
     Dim _pressureValue As Double
     Dim Stage As Integer
     Dim _pressureLimit As Double
-    Dim _pressureIndex As Integer
-    Dim _shearFactors() As Factors.FactorType
+    Dim _nameOption As Integer
+    Dim _responseColumnFactors() As Factors.FactorType
     Dim _variableInfo As ImportModels.VarInfoType
     Dim _valueEntries() As DataTypes.ValueType
     Dim _altValueEntries() As DataTypes.ValueType
