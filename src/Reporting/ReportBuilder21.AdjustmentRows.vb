@@ -104,18 +104,18 @@ Partial Friend NotInheritable Class ReportBuilder21
 			
 			If TitleEnabled = 1 Then
 				Dim stressText As String
-				stressText = CStr(_minStress * 100.0)
+				stressText = CStr(_timeAdjustmentRate * 100.0)
 				ReDim RowValues(11)
 				If RecordIndex = 0 Then
 					RowValues(1) = StringTable.GetString(1292316)
 					
-					' The suffix depends on the text length of CStr(_minStress * 100.0), separator
-					' included. A _minStress of 0.125 gives "12.5", four characters, and takes
+					' The suffix depends on the text length of CStr(_timeAdjustmentRate * 100.0), separator
+					' included. A _timeAdjustmentRate of 0.125 gives "12.5", four characters, and takes
 					' 1292345, while 0.3333 gives "33.33" and takes 29085.
 					If (stressText).Length > 4 Then
-						RowValues(2) = EmptyText & CStr(_minStress * 100.0) & StringTable.GetString(29085)
+						RowValues(2) = EmptyText & CStr(_timeAdjustmentRate * 100.0) & StringTable.GetString(29085)
 					Else
-						RowValues(2) = EmptyText & CStr(_minStress * 100.0) & StringTable.GetString(1292345)
+						RowValues(2) = EmptyText & CStr(_timeAdjustmentRate * 100.0) & StringTable.GetString(1292345)
 					End If
 					RowValues(3) = (EmptyText & Date.FromOADate(_minX).ToString(DateFormat))
 					For RowIndex = 1 To XCount
@@ -188,15 +188,15 @@ Partial Friend NotInheritable Class ReportBuilder21
 				' The net difference uses the price after the last rule, SalePriceAdj(ColumnBase).
 				' A sale of 200000 adjusted to 210000 gives 10000 and 5. A SalePrice of 0 shows 0
 				' percent instead of dividing by zero.
-				_yOffset = Items(ItemIndexes(RowMap(RowIndex))).SalePriceAdj(ColumnBase) - Items(ItemIndexes(RowMap(RowIndex))).SalePrice
+				_priceAdjustment = Items(ItemIndexes(RowMap(RowIndex))).SalePriceAdj(ColumnBase) - Items(ItemIndexes(RowMap(RowIndex))).SalePrice
 				
 				If (Items(ItemIndexes(RowMap(RowIndex))).SalePrice <> 0) Then
-					_xOffset = 100.0 * _yOffset / Items(ItemIndexes(RowMap(RowIndex))).SalePrice
+					_adjustmentPercent = 100.0 * _priceAdjustment / Items(ItemIndexes(RowMap(RowIndex))).SalePrice
 				Else
-					_xOffset = 0.0
+					_adjustmentPercent = 0.0
 				End If
-				RowValues(RowIndex + RowIndex + 2) = EmptyText & ValueFormatter.FormatValue(_xOffset, ReportSettings.FormatStrings(_firstRow)) & StringTable.GetString(29085)
-				RowValues(RowIndex + RowIndex + 3) = ValueFormatter.FormatValue(_yOffset, PriceFormat)
+				RowValues(RowIndex + RowIndex + 2) = EmptyText & ValueFormatter.FormatValue(_adjustmentPercent, ReportSettings.FormatStrings(_firstRow)) & StringTable.GetString(29085)
+				RowValues(RowIndex + RowIndex + 3) = ValueFormatter.FormatValue(_priceAdjustment, PriceFormat)
 			End If
 		Next RowIndex
 		If (_convergenceCode <> 0) Then ReportPrinter.WriteCells("", 0, _comments, 0, Sheet)
@@ -232,10 +232,10 @@ Partial Friend NotInheritable Class ReportBuilder21
 		End If
 		RowValues(2) = EmptyText
 		RowValues(3) = EmptyText
-		RowValues(4) = ValueFormatter.FormatValue(_jointRotations(_reportMonth + 1), PriceFormat)
+		RowValues(4) = ValueFormatter.FormatValue(_indicatedValues(_reportMonth + 1), PriceFormat)
 		For RowIndex = 1 To XCount
 			If RowMap(RowIndex) > 0 Then
-				' In this row column 4 holds _jointRotations(_reportMonth + 1), so each
+				' In this row column 4 holds _indicatedValues(_reportMonth + 1), so each
 				' comparable's pair moves one cell right. Comparable 1 fills 5 and 6 here.
 				RowValues(RowIndex + RowIndex + 3) = EmptyText
 				RowValues(RowIndex + RowIndex + 4) = ValueFormatter.FormatValue(Items(ItemIndexes(RowMap(RowIndex))).SalePriceAdj(ColumnBase), PriceFormat)
@@ -256,7 +256,7 @@ Partial Friend NotInheritable Class ReportBuilder21
 				Case 0
 					
 					If _nodeCount = 0 Then
-						ReportPrinter.WriteCells(StringTable.GetString(1292484) & ValueFormatter.FormatValue(_jointRotations(_reportMonth + 1), PriceFormat) & StringTable.GetString(1292565), 0, Sheet)
+						ReportPrinter.WriteCells(StringTable.GetString(1292484) & ValueFormatter.FormatValue(_indicatedValues(_reportMonth + 1), PriceFormat) & StringTable.GetString(1292565), 0, Sheet)
 						Select Case (ReportMode)
 							Case (0)
 								ReportPrinter.WriteCells(StringTable.GetString(1292692), 0, Sheet)
@@ -266,17 +266,17 @@ Partial Friend NotInheritable Class ReportBuilder21
 								ReportPrinter.WriteCells(StringTable.GetString(1292850), 0, Sheet)
 						End Select
 					Else
-						ReportPrinter.WriteCells(StringTable.GetString(1292484) & ValueFormatter.FormatValue(_jointRotations(_reportMonth + 1), PriceFormat) & StringTable.GetString(1292921), 0, Sheet)
+						ReportPrinter.WriteCells(StringTable.GetString(1292484) & ValueFormatter.FormatValue(_indicatedValues(_reportMonth + 1), PriceFormat) & StringTable.GetString(1292921), 0, Sheet)
 					End If
 					
 				Case 1
-					ReportPrinter.WriteCells(StringTable.GetString(1292484) & ValueFormatter.FormatValue(_jointRotations(_reportMonth + 1), PriceFormat) & StringTable.GetString(1293059), 0, Sheet)
+					ReportPrinter.WriteCells(StringTable.GetString(1292484) & ValueFormatter.FormatValue(_indicatedValues(_reportMonth + 1), PriceFormat) & StringTable.GetString(1293059), 0, Sheet)
 					ReportPrinter.WriteCells(StringTable.GetString(1293186), 0, Sheet)
 					
 				Case 2
 					
 					If _nodeCount = 0 Then
-						ReportPrinter.WriteCells(StringTable.GetString(1292484) & ValueFormatter.FormatValue(_jointRotations(_reportMonth + 1), PriceFormat) & StringTable.GetString(1293247) & CStr(_compCount), 0, Sheet)
+						ReportPrinter.WriteCells(StringTable.GetString(1292484) & ValueFormatter.FormatValue(_indicatedValues(_reportMonth + 1), PriceFormat) & StringTable.GetString(1293247) & CStr(_compCount), 0, Sheet)
 						Select Case (ReportMode)
 							Case (0)
 								ReportPrinter.WriteCells(StringTable.GetString(1293366), 0, Sheet)
@@ -286,13 +286,13 @@ Partial Friend NotInheritable Class ReportBuilder21
 								ReportPrinter.WriteCells(StringTable.GetString(1293646), 0, Sheet)
 						End Select
 					Else
-						ReportPrinter.WriteCells(StringTable.GetString(1292484) & ValueFormatter.FormatValue(_jointRotations(_reportMonth + 1), PriceFormat) & StringTable.GetString(1293247) & CStr(_compCount), 0, Sheet)
+						ReportPrinter.WriteCells(StringTable.GetString(1292484) & ValueFormatter.FormatValue(_indicatedValues(_reportMonth + 1), PriceFormat) & StringTable.GetString(1293247) & CStr(_compCount), 0, Sheet)
 						ReportPrinter.WriteCells(StringTable.GetString(1293778), 0, Sheet)
 					End If
 					
 				Case Else
 					If _nodeCount = 0 Then
-						ReportPrinter.WriteCells(StringTable.GetString(1292484) & ValueFormatter.FormatValue(_jointRotations(_reportMonth + 1), PriceFormat) & StringTable.GetString(1293843) & CStr(_compCount), 0, Sheet)
+						ReportPrinter.WriteCells(StringTable.GetString(1292484) & ValueFormatter.FormatValue(_indicatedValues(_reportMonth + 1), PriceFormat) & StringTable.GetString(1293843) & CStr(_compCount), 0, Sheet)
 						Select Case (ReportMode)
 							Case (0)
 								ReportPrinter.WriteCells(StringTable.GetString(1293966), 0, Sheet)
@@ -303,7 +303,7 @@ Partial Friend NotInheritable Class ReportBuilder21
 						End Select
 						ReportPrinter.WriteCells(StringTable.GetString(1294612) & _massPerLength & StringTable.GetString(1294663) & _massPerLength & StringTable.GetString(1294706) & _massPerLength & StringTable.GetString(198807), 0, Sheet)
 					Else
-						ReportPrinter.WriteCells(StringTable.GetString(1292484) & ValueFormatter.FormatValue(_jointRotations(_reportMonth + 1), PriceFormat) & StringTable.GetString(1293843) & CStr(_compCount), 0, Sheet)
+						ReportPrinter.WriteCells(StringTable.GetString(1292484) & ValueFormatter.FormatValue(_indicatedValues(_reportMonth + 1), PriceFormat) & StringTable.GetString(1293843) & CStr(_compCount), 0, Sheet)
 						Select Case (ReportMode)
 							Case (0)
 								ReportPrinter.WriteCells(StringTable.GetString(1294729) & CStr(_massPerLength) & StringTable.GetString(1294925), 0, Sheet)

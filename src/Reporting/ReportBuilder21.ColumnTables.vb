@@ -91,15 +91,15 @@ Partial Friend NotInheritable Class ReportBuilder21
         FooterWritten = 0
         Sheet.FirstSectionTitle = 1
         ' Each pass builds one page of up to XCount columns. With 7 columns and XCount 3, pages
-        ' start at 1, 4 and 7. If _decimalPlaces is below 1, no page is built.
-        For _rulerOffset = 1 To _decimalPlaces Step XCount
+        ' start at 1, 4 and 7. If _tableCompCount is below 1, no page is built.
+        For _rulerOffset = 1 To _tableCompCount Step XCount
             'find which columns to put on this page
             _rowCount = 0
             For RowIndex = 1 To XCount
                 RowMap(RowIndex) = (_rulerOffset + RowIndex - 1)
                 ' Slots past the last column are set to 0, so the last page above maps 7, 0, 0.
                 ' Zeros only ever trail, which lets the header loops stop at the first one.
-                If RowMap(RowIndex) > _decimalPlaces Then
+                If RowMap(RowIndex) > _tableCompCount Then
                     RowMap(RowIndex) = 0
                 Else
                     _rowCount = _rowCount + 1
@@ -111,9 +111,9 @@ Partial Friend NotInheritable Class ReportBuilder21
             IsBlockStart = 0
             FooterWritten = 0
             ReportPrinter.WriteBlankLine(Sheet)
-            ' Row 0 pairs the label from DataTypes. Rows 1 to _decimalPlaces pair each column's
+            ' Row 0 pairs the label from DataTypes. Rows 1 to _tableCompCount pair each column's
             ' item label through ItemIndexes.
-            For RowIndex = 0 To _decimalPlaces
+            For RowIndex = 0 To _tableCompCount
                 If IsBlockStart = 0 Then FillReportHeader()
                 ReDim RowValues(0 To 2)
                 If RowIndex = 0 Then

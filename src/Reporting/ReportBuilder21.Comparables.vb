@@ -6,17 +6,17 @@ Partial Friend NotInheritable Class ReportBuilder21
 		If RowCount2 > _groupIndex Then RowCount2 = _groupIndex
 
 		If _nodeCount = 0 Then
-			If _decimalPlaces > _groupIndex Then _decimalPlaces = _groupIndex
+			If _tableCompCount > _groupIndex Then _tableCompCount = _groupIndex
 			If _compCount > _groupIndex Then _compCount = _groupIndex
 		Else
-			_decimalPlaces = _loadStepCount
+			_tableCompCount = _loadStepCount
 			_compCount = _loadStepCount
 		End If
 
 		ReDim _euclideanDistances(_groupIndex), _minkowskiDistances(_groupIndex)
 		' Slot 1 is the top-ranked comp, 2 the least-adjusted, 3 the average and 4 the
 		' score-weighted value. ReDim clears them on every call.
-		ReDim _jointRotations(4)
+		ReDim _indicatedValues(4)
 		Dim divisor As Double
 		Dim scaledDistance As Double
 		For RowIndex = 1 To _groupIndex
@@ -44,7 +44,7 @@ Partial Friend NotInheritable Class ReportBuilder21
 					Else
 						_difference = (.XSim(ColumnIndex) - DataTypes(LabelIndex).XSim(ColumnIndex)) / divisor
 					End If
-					.DistanceEucl = .DistanceEucl + _difference * _difference * Records(ColumnIndex).Weight / _thickness
+					.DistanceEucl = .DistanceEucl + _difference * _difference * Records(ColumnIndex).Weight / _weightSum
 					' The Minkowski term is relative to the subject's value. If that value is not
 					' positive, the raw difference is used.
 					If DataTypes(LabelIndex).XSim(ColumnIndex) > 0 Then
@@ -53,7 +53,7 @@ Partial Friend NotInheritable Class ReportBuilder21
 						divisor = 1
 					End If
 					_difference = Math.Abs(.XSim(ColumnIndex) - DataTypes(LabelIndex).XSim(ColumnIndex)) / divisor
-					.DistanceMink = .DistanceMink + _difference * Records(ColumnIndex).Weight / _thickness
+					.DistanceMink = .DistanceMink + _difference * Records(ColumnIndex).Weight / _weightSum
 				Next
 				.DistanceEucl = Math.Sqrt(.DistanceEucl)
 				_euclideanDistances(RowIndex) = .DistanceEucl
@@ -121,7 +121,7 @@ Partial Friend NotInheritable Class ReportBuilder21
 							_monthsElapsed = (.Days - DateValue) / 30.4375
 							' A monthly rate of 0.01 over 2 months scales the price by 0.98. Rows
 							' with no day count or no base date are left unadjusted.
-							.SalePriceAdj(0) = .SalePrice * (1 - _monthsElapsed * _minStress)
+							.SalePriceAdj(0) = .SalePrice * (1 - _monthsElapsed * _timeAdjustmentRate)
 							.Adj(0) = .SalePriceAdj(0) - .SalePrice
 							.AbsDollarAdj = .AbsDollarAdj + Math.Abs(.Adj(0))
 						Else
@@ -150,7 +150,7 @@ Partial Friend NotInheritable Class ReportBuilder21
 			End If
 		Next
 
-		_jointRotations(1) = Items(ItemIndexes(1)).SalePriceAdj(ColumnBase)
+		_indicatedValues(1) = Items(ItemIndexes(1)).SalePriceAdj(ColumnBase)
 
 		_bestCompIndex = 1
 		_maxZ = Items(ItemIndexes(1)).AbsDollarAdj
@@ -170,7 +170,7 @@ Partial Friend NotInheritable Class ReportBuilder21
 				If _reportSummaryRows > 0 Then
 					Call CellWriter.WriteNumber(Items(ItemIndexes(RowIndex)).SalePriceAdj(ColumnBase), Items(ItemIndexes(RowIndex)).Row, _reportSummaryRows)
 				End If
-				_jointRotations(3) = _jointRotations(3) + Items(ItemIndexes(RowIndex)).SalePriceAdj(ColumnBase)
+				_indicatedValues(3) = _indicatedValues(3) + Items(ItemIndexes(RowIndex)).SalePriceAdj(ColumnBase)
 				If ReportMode = 0 Or ReportMode = 2 Then
 					_difference = (_massPerLength - Items(ItemIndexes(RowIndex)).DistanceEucl) / _massPerLength * 100
 				Else
@@ -179,16 +179,16 @@ Partial Friend NotInheritable Class ReportBuilder21
 				' Comps farther away than _massPerLength score 0 and add no weight.
 				If _difference < 0 Then _difference = 0
 				_shearForce += _difference
-				_jointRotations(4) = _jointRotations(4) + _difference * Items(ItemIndexes(RowIndex)).SalePriceAdj(ColumnBase)
+				_indicatedValues(4) = _indicatedValues(4) + _difference * Items(ItemIndexes(RowIndex)).SalePriceAdj(ColumnBase)
 			End If
 		Next
-		_jointRotations(2) = Items(ItemIndexes(_bestCompIndex)).SalePriceAdj(ColumnBase)
-		_jointRotations(3) = _jointRotations(3) / _compCount
+		_indicatedValues(2) = Items(ItemIndexes(_bestCompIndex)).SalePriceAdj(ColumnBase)
+		_indicatedValues(3) = _indicatedValues(3) / _compCount
 		' Divides only when some comp scored above zero.
-		If _shearForce > 0 Then _jointRotations(4) = _jointRotations(4) / _shearForce
+		If _shearForce > 0 Then _indicatedValues(4) = _indicatedValues(4) / _shearForce
 
 
-		If _offsetX > 0 Then Call CellWriter.WriteNumber(_jointRotations(_reportMonth + 1), DataTypes(LabelIndex).Row, _offsetX)
+		If _offsetX > 0 Then Call CellWriter.WriteNumber(_indicatedValues(_reportMonth + 1), DataTypes(LabelIndex).Row, _offsetX)
 	End Sub
 	
 	Private Sub BuildRuler()

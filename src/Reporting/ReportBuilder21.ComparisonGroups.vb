@@ -190,9 +190,9 @@ Namespace Reporting
                                         _currentValue.Row = RowIndex
                                         _tolerance = CDbl(CellWriter.ReadValue(_currentValue))
                                         ' Days is written only for a present, nonzero,
-                                        ' non-sentinel value while _minStress is nonzero;
+                                        ' non-sentinel value while _timeAdjustmentRate is nonzero;
                                         ' otherwise it keeps its earlier value.
-                                        If Not _currentValue.IsMissing AndAlso _minStress <> 0 And _tolerance <> 0 And _tolerance <> -1.7E+308 Then
+                                        If Not _currentValue.IsMissing AndAlso _timeAdjustmentRate <> 0 And _tolerance <> 0 And _tolerance <> -1.7E+308 Then
                                             .Days = _tolerance
                                         End If
                                     End If
@@ -239,7 +239,7 @@ Namespace Reporting
 
             ' With node matching on and no row matched in order, no report can be built.
             If _nodeCount <> 0 AndAlso _loadStepCount < 1 Then
-                _outputFormat = StringTable.GetString(1289350)
+                _errorMessage = StringTable.GetString(1289350)
                 Exit Sub
             End If
 
@@ -272,7 +272,7 @@ Namespace Reporting
 
             ' Stops before any statistics when no row passed MatchesCriteria.
             If LabelCount = 0 Then
-                _outputFormat = StringTable.GetString(949072)
+                _errorMessage = StringTable.GetString(949072)
                 Exit Sub
             End If
 
@@ -281,17 +281,17 @@ Namespace Reporting
 
             If _groupIndex <= 1 Then
 
-                _outputFormat = StringTable.GetString(949177)
+                _errorMessage = StringTable.GetString(949177)
 
                 Exit Sub
             End If
 
             ' _groupIndex is at least 2 here, so the n − 1 divisor below is never zero.
-            _scaleFactor = _groupIndex
+            _observationCount = _groupIndex
 
             For ColumnIndex = 1 To ColumnBase
 
-                _adjustmentRules(ColumnIndex).NumericValues = _adjustmentRules(ColumnIndex).NumericValues / _scaleFactor
+                _adjustmentRules(ColumnIndex).NumericValues = _adjustmentRules(ColumnIndex).NumericValues / _observationCount
 
             Next ColumnIndex
 
@@ -317,7 +317,7 @@ Namespace Reporting
                     ' Sample standard deviation with an n − 1 divisor. X values 2, 4 and 6 give a
                     ' mean of 4, squared deviations summing to 8, 8 / 2 = 4, root 2, and a
                     ' coefficient of variation of 2 / 4 * 100 = 50.
-                    .TotalValues = Math.Sqrt(Math.Abs(.TotalValues / (_scaleFactor - 1)))
+                    .TotalValues = Math.Sqrt(Math.Abs(.TotalValues / (_observationCount - 1)))
 
                     ' A zero mean would divide by zero, so ThirdRowValues is left as it was for
                     ' that column.
@@ -327,11 +327,11 @@ Namespace Reporting
 
             Next ColumnIndex
 
-            _scaleFactor = _groupIndex
+            _observationCount = _groupIndex
 
             For ColumnIndex = 1 To DateXSimIndex
 
-                Records(ColumnIndex).NumericValues = Records(ColumnIndex).NumericValues / _scaleFactor
+                Records(ColumnIndex).NumericValues = Records(ColumnIndex).NumericValues / _observationCount
 
             Next ColumnIndex
 
@@ -353,7 +353,7 @@ Namespace Reporting
 
                 With Records(ColumnIndex)
 
-                    .TotalValues = Math.Sqrt(Math.Abs(.TotalValues / (_scaleFactor - 1)))
+                    .TotalValues = Math.Sqrt(Math.Abs(.TotalValues / (_observationCount - 1)))
 
                     If .NumericValues <> 0 Then .ThirdRowValues = .TotalValues / .NumericValues * 100
 

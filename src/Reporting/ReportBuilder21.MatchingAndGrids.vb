@@ -267,7 +267,7 @@ Partial Friend Class ReportBuilder21
         Dim ctitle, seriescstr, seriesrstr, xcol, yrow As String
 
         'Number of stacked boxplots in chart
-        _lineWidth = _decimalPlaces * ColumnBase
+        _plotCount = _tableCompCount * ColumnBase
 
         seriescstr = StringTable.GetString(1295276)
 
@@ -287,15 +287,15 @@ Partial Friend Class ReportBuilder21
         'DEFINE THE DATA
         '------------------------------------------------------
 
-        ReDim plotData(_decimalPlaces, ColumnBase)
-        For RowIndex = 1 To _decimalPlaces
+        ReDim plotData(_tableCompCount, ColumnBase)
+        For RowIndex = 1 To _tableCompCount
             For RecordIndex = 1 To ColumnBase
                 plotData(RowIndex, RecordIndex) = Items(ItemIndexes(RowIndex)).Adj(RecordIndex)
             Next RecordIndex
         Next RowIndex
 
-        ReDim celltitlesstr(_decimalPlaces)
-        For RowIndex = 1 To _decimalPlaces
+        ReDim celltitlesstr(_tableCompCount)
+        For RowIndex = 1 To _tableCompCount
             celltitlesstr(RowIndex) = Items(ItemIndexes(RowIndex)).Label(0)
         Next
 
@@ -312,10 +312,10 @@ Partial Friend Class ReportBuilder21
 
         ' _boxPlotData is passed to the plot writer before ShowPlotForm receives it, so keep this
         ' order.
-        ReportWriter4.WriteInteractionPlot(_decimalPlaces, ColumnBase, plotData, celltitlesstr, cellrowlabelsstr, seriescstr, seriesrstr, xcol, yrow, ctitle, _boxPlotData)
+        ReportWriter4.WriteInteractionPlot(_tableCompCount, ColumnBase, plotData, celltitlesstr, cellrowlabelsstr, seriescstr, seriesrstr, xcol, yrow, ctitle, _boxPlotData)
 
         '------------------------------------------
-        Call ReportWriter4.ShowPlotForm(FENBEFEN.Enums._FormType.BoxPlotSpread, 0, _lineWidth, _boxPlotData, _stepCount, _itemLabels, _sectionItems(_pageNumber).Values(0), _sectionItems(_dataSetCount).Values(0), _panelForm, _isDirty)
+        Call ReportWriter4.ShowPlotForm(FENBEFEN.Enums._FormType.BoxPlotSpread, 0, _plotCount, _boxPlotData, _stepCount, _itemLabels, _sectionItems(_pageNumber).Values(0), _sectionItems(_dataSetCount).Values(0), _panelForm, _isDirty)
 
     End Sub
 
@@ -351,7 +351,7 @@ Partial Friend Class ReportBuilder21
 
         ' The baseline row comes first, then one row per item, each with two values. For example,
         ' 3 items give 4 rows times 2, which is 8.
-        _lineWidth = (_decimalPlaces + 1) * 2
+        _plotCount = (_tableCompCount + 1) * 2
 
         seriescstr = StringTable.GetString(1295468)
         seriesrstr = StringTable.GetString(1295523)
@@ -370,23 +370,23 @@ Partial Friend Class ReportBuilder21
         'DEFINE THE DATA
         '------------------------------------------------------
 
-        ReDim plotData(_decimalPlaces + 1, 2)
+        ReDim plotData(_tableCompCount + 1, 2)
 
-        ' Row 1 is the baseline, with 0 in the first column and _jointRotations(_reportMonth + 1)
+        ' Row 1 is the baseline, with 0 in the first column and _indicatedValues(_reportMonth + 1)
         ' in the second. Item rows are therefore shifted down by one.
         plotData(1, 1) = 0
-        plotData(1, 2) = _jointRotations(_reportMonth + 1)
+        plotData(1, 2) = _indicatedValues(_reportMonth + 1)
 
-        For RowIndex = 2 To _decimalPlaces + 1
+        For RowIndex = 2 To _tableCompCount + 1
             plotData(RowIndex, 1) = Items(ItemIndexes(RowIndex - 1)).SalePrice
             ' ColumnBase is the last adjustment column used by the adjustment grid, so this takes
             ' the price after all of those adjustments.
             plotData(RowIndex, 2) = Items(ItemIndexes(RowIndex - 1)).SalePriceAdj(ColumnBase)
         Next RowIndex
 
-        ReDim celltitlesstr(_decimalPlaces + 1)
+        ReDim celltitlesstr(_tableCompCount + 1)
         celltitlesstr(1) = DataTypes(LabelIndex).Label(0)
-        For RowIndex = 2 To _decimalPlaces + 1
+        For RowIndex = 2 To _tableCompCount + 1
             celltitlesstr(RowIndex) = Items(ItemIndexes(RowIndex - 1)).Label(0)
         Next
 
@@ -397,9 +397,9 @@ Partial Friend Class ReportBuilder21
         _selectionStart = 343
         _startOffset = 344
 
-        ReportWriter4.WriteInteractionPlot(_decimalPlaces + 1, 2, plotData, celltitlesstr, cellrowlabelsstr, seriescstr, seriesrstr, xcol, yrow, ctitle, _boxPlotData)
+        ReportWriter4.WriteInteractionPlot(_tableCompCount + 1, 2, plotData, celltitlesstr, cellrowlabelsstr, seriescstr, seriesrstr, xcol, yrow, ctitle, _boxPlotData)
 
-        Call ReportWriter4.ShowPlotForm(FENBEFEN.Enums._FormType.BoxPlotSpread, 0, _lineWidth, _boxPlotData, _cycleCount, _itemNotes, _sectionItems(_selectionStart).Values(0), _sectionItems(_startOffset).Values(0), _panelForm, _isDirty)
+        Call ReportWriter4.ShowPlotForm(FENBEFEN.Enums._FormType.BoxPlotSpread, 0, _plotCount, _boxPlotData, _cycleCount, _itemNotes, _sectionItems(_selectionStart).Values(0), _sectionItems(_startOffset).Values(0), _panelForm, _isDirty)
 
     End Sub
 

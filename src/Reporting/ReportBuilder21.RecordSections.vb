@@ -50,11 +50,11 @@ Partial Friend NotInheritable Class ReportBuilder21
                  Date.FromOADate(_minX).ToString(DateFormat) + StringTable.GetString(1290740), 0, Sheet)
                 ' The stress is printed twice: as stored, and times 100. For example, 0.05 prints
                 ' as 0.05 and as 5.
-                ReportPrinter.WriteCells(StringTable.GetString(625009), 0, CStr(_minStress) + StringTable.GetString(49370) + _
-                CStr(_minStress * 100) + StringTable.GetString(1290867), 0, Sheet)
+                ReportPrinter.WriteCells(StringTable.GetString(625009), 0, CStr(_timeAdjustmentRate) + StringTable.GetString(49370) + _
+                CStr(_timeAdjustmentRate * 100) + StringTable.GetString(1290867), 0, Sheet)
 
                 ReportPrinter.WriteCells(StringTable.GetString(1290892), 0, StringTable.GetString(1290943) + _
-                CStr(_minStress) + StringTable.GetString(1290988), 0, Sheet)
+                CStr(_timeAdjustmentRate) + StringTable.GetString(1290988), 0, Sheet)
                 ReportPrinter.WriteCells(StringTable.GetString(1291025), 0, Sheet)
                 ReportPrinter.WriteCells(StringTable.GetString(1291229), 0, Sheet)
                 ReportPrinter.WriteBlankLine(Sheet)

@@ -16,16 +16,16 @@ Partial Friend NotInheritable Class ReportBuilder21
         Dim seriesNames() As String
         Dim yrow As String
 
-        _lineWidth = _decimalPlaces * 2
+        _plotCount = _tableCompCount * 2
         If LabelCount > 1 Then
             yrow = StringTable.GetString(1295369) & DataTypes(LabelIndex).Label(0)
         Else
             yrow = StringTable.GetString(754038)
         End If
 
-        ReDim plotData(_decimalPlaces, 2)
-        ReDim itemNames(_decimalPlaces)
-        For RowIndex = 1 To _decimalPlaces
+        ReDim plotData(_tableCompCount, 2)
+        ReDim itemNames(_tableCompCount)
+        For RowIndex = 1 To _tableCompCount
             With Items(ItemIndexes(RowIndex))
                 plotData(RowIndex, 1) = .SalePriceAdj(ColumnBase) - .SalePrice
                 plotData(RowIndex, 2) = .AbsDollarAdj
@@ -34,8 +34,8 @@ Partial Friend NotInheritable Class ReportBuilder21
         Next RowIndex
         seriesNames = {"", StringTable.GetString(1292354), StringTable.GetString(1292385)}
 
-        ReportWriter4.WriteInteractionPlot(_decimalPlaces, 2, plotData, itemNames, seriesNames, StringTable.GetString(1295276), StringTable.GetString(1295315), StringTable.GetString(1295350), yrow, "", _boxPlotData)
-        Call ReportWriter4.ShowPlotForm(FENBEFEN.Enums._FormType.BoxPlotSpread, 0, _lineWidth, _boxPlotData, _frameIndex, _adjustmentNames, _sectionItems(346).Values(0), _sectionItems(347).Values(0), _panelForm, _isDirty)
+        ReportWriter4.WriteInteractionPlot(_tableCompCount, 2, plotData, itemNames, seriesNames, StringTable.GetString(1295276), StringTable.GetString(1295315), StringTable.GetString(1295350), yrow, "", _boxPlotData)
+        Call ReportWriter4.ShowPlotForm(FENBEFEN.Enums._FormType.BoxPlotSpread, 0, _plotCount, _boxPlotData, _frameIndex, _adjustmentNames, _sectionItems(346).Values(0), _sectionItems(347).Values(0), _panelForm, _isDirty)
     End Sub
 
     ''' <summary>The picture section of the net and gross adjustment plot, as InitializeSectionLayout writes its own.</summary>

@@ -3,8 +3,8 @@ Partial Friend NotInheritable Class ReportBuilder21
 
     ''' <summary>
     ''' Loads and checks this report's saved options. On any failure it puts a message in
-    ''' _outputFormat and returns early, so fields after that point keep their earlier values. The
-    ''' Len checks below treat any text in _outputFormat as an error, so it must be empty on entry.
+    ''' _errorMessage and returns early, so fields after that point keep their earlier values. The
+    ''' Len checks below treat any text in _errorMessage as an error, so it must be empty on entry.
     ''' </summary>
     Private Sub LoadReportSettings()
 
@@ -15,7 +15,7 @@ Partial Friend NotInheritable Class ReportBuilder21
         If _reportMonth = (3) Then
             _massPerLength = MathHelper.ReadDouble(_sectionItems(314).ParagraphValues(0))
             If (_massPerLength) <= (0.0) Then
-                _outputFormat = StringTable.GetString(1288861)
+                _errorMessage = StringTable.GetString(1288861)
                 Exit Sub
             End If
         Else
@@ -65,7 +65,7 @@ Partial Friend NotInheritable Class ReportBuilder21
         If (ReportMode = 2) Then
             BaseValue = MathHelper.ReadDouble(_sectionItems(313).ParagraphValues(0))
             If (BaseValue) <= (0.0) Then
-                _outputFormat = StringTable.GetString(1289055)
+                _errorMessage = StringTable.GetString(1289055)
                 Exit Sub
             End If
         Else
@@ -133,8 +133,8 @@ Partial Friend NotInheritable Class ReportBuilder21
                 ' variable in item 128.
                 If (_gridOriginRow = 0) Then
                     _modelName = Trim$(_sectionItems(129).ParagraphValues(0))
-                    ObservationBuilder.ParseCriteriaLegacy(_modelName, _gridRows, _secondaryLabelGrid, _secondaryValueGrid, _outputFormat)
-                    If (Len(_outputFormat) > 0) Then
+                    ObservationBuilder.ParseCriteriaLegacy(_modelName, _gridRows, _secondaryLabelGrid, _secondaryValueGrid, _errorMessage)
+                    If (Len(_errorMessage) > 0) Then
                         Exit Sub
                     End If
                 Else
@@ -145,8 +145,8 @@ Partial Friend NotInheritable Class ReportBuilder21
                 End If
             Case Else
                 _helpText = Trim$(_sectionItems(131).ParagraphValues(0))
-                ObservationBuilder.ParseCriteriaLegacy(_helpText, _flagBits, _noteTable, _matrixTable, _outputFormat)
-                If (Len(_outputFormat) > 0) Then
+                ObservationBuilder.ParseCriteriaLegacy(_helpText, _flagBits, _noteTable, _matrixTable, _errorMessage)
+                If (Len(_errorMessage) > 0) Then
                     Exit Sub
                 End If
         End Select
@@ -192,8 +192,8 @@ Partial Friend NotInheritable Class ReportBuilder21
                 _originY = _originY + 1
                 _backComponents(_tableRows).Label = CellWriter.GetVariableName(_componentCount, 0, 0, RecordIndex)
                 _backComponents(_tableRows).Spec = Trim$(_sectionItems(ColumnIndex + ColumnIndex + (1)).ParagraphValues(0))
-                ObservationBuilder.ParseCriteria(_backComponents(_tableRows).Spec, _backComponents(_tableRows).CriteriaCount, _backComponents(_tableRows).CriteriaLabels, _backComponents(_tableRows).CriteriaValues, _outputFormat)
-                If Len(_outputFormat) > 0 Then Exit Sub
+                ObservationBuilder.ParseCriteria(_backComponents(_tableRows).Spec, _backComponents(_tableRows).CriteriaCount, _backComponents(_tableRows).CriteriaLabels, _backComponents(_tableRows).CriteriaValues, _errorMessage)
+                If Len(_errorMessage) > 0 Then Exit Sub
             End If
         Next ColumnIndex
         RecordIndex = SpecParser.ReadFirstValue(0, _sectionItems(20).ParagraphValues(0))
@@ -242,8 +242,8 @@ Partial Friend NotInheritable Class ReportBuilder21
             ' The title stays on only when item 22 is nonzero and _minX converts to a date. In
             ' every other case it is switched off.
             If (TitleEnabled = 1) Then
-                _minStress = MathHelper.ReadDouble(_sectionItems(22).ParagraphValues(0))
-                If Not (_minStress = 0.0) Then
+                _timeAdjustmentRate = MathHelper.ReadDouble(_sectionItems(22).ParagraphValues(0))
+                If Not (_timeAdjustmentRate = 0.0) Then
                     If _minX > -657435.0 AndAlso _minX < 2958466.0 Then
                         DateValue = _minX
                     Else
@@ -261,7 +261,7 @@ Partial Friend NotInheritable Class ReportBuilder21
         End If
         ReDim Records(18)
         DateXSimIndex = (0)
-        _thickness = (0.0)
+        _weightSum = (0.0)
         For ColumnIndex = 1 To 17
             ' Weighted variables sit at items 23 + 2i and their weights at 24 + 2i. For example, i
             ' = 1 uses items 25 and 26, and i = 17 uses items 57 and 58.
@@ -276,12 +276,12 @@ Partial Friend NotInheritable Class ReportBuilder21
                 FooterLine = Trim$(_sectionItems((24) + ColumnIndex + ColumnIndex).ParagraphValues(0))
                 If IsNumeric(FooterLine) Then
                     ' Negative weights count by size and non-numeric text counts as 0. For
-                    ' example, "-2" and "3" give weights 2 and 3, and _thickness becomes 5.
+                    ' example, "-2" and "3" give weights 2 and 3, and _weightSum becomes 5.
                     Records(DateXSimIndex).Weight = Math.Abs(CDbl(FooterLine))
                 Else
                     Records(DateXSimIndex).Weight = (0.0)
                 End If
-                _thickness = _thickness + Math.Abs(Records(DateXSimIndex).Weight)
+                _weightSum = _weightSum + Math.Abs(Records(DateXSimIndex).Weight)
             End If
         Next ColumnIndex
         ' The date variable reuses item 20 and takes its weight from item 318. It is added after
@@ -299,12 +299,12 @@ Partial Friend NotInheritable Class ReportBuilder21
                 Else
                     Records(DateXSimIndex).Weight = (0.0)
                 End If
-                _thickness = _thickness + Math.Abs(Records(DateXSimIndex).Weight)
+                _weightSum = _weightSum + Math.Abs(Records(DateXSimIndex).Weight)
             End If
         End If
         ' At least one weighted variable is required.
         If (DateXSimIndex = 0) Then
-            _outputFormat = StringTable.GetString(1289152)
+            _errorMessage = StringTable.GetString(1289152)
             Exit Sub
         End If
         _nodeCount = _sectionItems(304).ParagraphValues(0)
@@ -313,7 +313,7 @@ Partial Friend NotInheritable Class ReportBuilder21
         ' 310.
         Select Case _nodeCount
             Case 0
-                _decimalPlaces = _sectionItems(84).ParagraphValues(0)
+                _tableCompCount = _sectionItems(84).ParagraphValues(0)
             Case 1
                 RecordIndex = SpecParser.ReadFirstValue(0, _sectionItems(305).ParagraphValues(0))
                 _rightComponent.VarNo = RecordIndex
@@ -327,8 +327,8 @@ Partial Friend NotInheritable Class ReportBuilder21
                 _elementTypeCode = _sectionItems(307).ParagraphValues(0)
                 If (_elementTypeCode = 0) Then
                     _fileComment = Trim$(_sectionItems(308).ParagraphValues(0))
-                    ObservationBuilder.ParseCriteriaLegacy(_fileComment, _paneIndex, _labelGrid, _valueGrid, _outputFormat)
-                    If (Len(_outputFormat) > 0) Then
+                    ObservationBuilder.ParseCriteriaLegacy(_fileComment, _paneIndex, _labelGrid, _valueGrid, _errorMessage)
+                    If (Len(_errorMessage) > 0) Then
                         Exit Sub
                     End If
                     ' One label slot is kept for each parsed criterion.
@@ -343,8 +343,8 @@ Partial Friend NotInheritable Class ReportBuilder21
                 End If
             Case Else
                 _authorName = Trim$(_sectionItems(310).ParagraphValues(0))
-                ObservationBuilder.ParseCriteriaLegacy(_authorName, _passIndex, _codeTable, _weightTable, _outputFormat)
-                If (Len(_outputFormat) > 0) Then
+                ObservationBuilder.ParseCriteriaLegacy(_authorName, _passIndex, _codeTable, _weightTable, _errorMessage)
+                If (Len(_errorMessage) > 0) Then
                     Exit Sub
                 End If
         End Select
@@ -390,7 +390,7 @@ Partial Friend NotInheritable Class ReportBuilder21
         Next ColumnIndex
         ' At least one adjustment rule is required.
         If (ColumnBase = 0) Then
-            _outputFormat = StringTable.GetString(1289251)
+            _errorMessage = StringTable.GetString(1289251)
             Exit Sub
         End If
         ' ParseIndexList returns its count in ColumnOffset and fills _indexBuffer from index 1,

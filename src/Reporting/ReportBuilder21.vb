@@ -40,11 +40,11 @@ Partial Friend NotInheritable Class ReportBuilder21
     Private ReportMode As Integer
     Private RowCount As Integer
     Private _compCount As Integer
-    Private _jointRotations As Double()
+    Private _indicatedValues As Double()
     Private _massPerLength As Double
     Private FooterWritten As Integer
     Private PriceFormat As String
-    Private _outputFormat As String
+    Private _errorMessage As String
     Private _upperBound As Double
     Private _lowerBound As Double
     Private Sheet As ReportTypes.HeType
@@ -82,11 +82,11 @@ Partial Friend NotInheritable Class ReportBuilder21
     Private _sectionRowCount As Integer
     Private _pageCapacity As Integer
     Private _selectionStart As Integer
-    Private _scaleFactor As Double
+    Private _observationCount As Double
     Private _dpiResolution As Integer
-    Private _xOffset As Double
-    Private _yOffset As Double
-    Private _lineWidth As Integer
+    Private _adjustmentPercent As Double
+    Private _priceAdjustment As Double
+    Private _plotCount As Integer
     Private RowCount2 As Integer
     Private _colorIndex As Integer
     Private _monthsElapsed As Double
@@ -97,7 +97,7 @@ Partial Friend NotInheritable Class ReportBuilder21
     Private _groupIndex As Integer
     Private _sortOrder As Integer
     Private _digitsPrecision As Integer
-    Private _decimalPlaces As Integer
+    Private _tableCompCount As Integer
     Private SecondLabelIndex As Integer
     Private DistanceIndex As Integer
     Private FirstStyleIndex As Integer
@@ -122,7 +122,7 @@ Partial Friend NotInheritable Class ReportBuilder21
     Private _matrixTable As Double(,)
     Private _headerNames As String()
     Private _rulers As ReportTypes.RulerType()
-    Private _minStress As Double
+    Private _timeAdjustmentRate As Double
     Private SubtitleText As String
     Private _maxStress As Double
     Private _countLimit As Integer
@@ -157,7 +157,7 @@ Partial Friend NotInheritable Class ReportBuilder21
     Private _offsetY As Integer
     Private _gridOriginRow As Integer
     Private _gridOriginColumn As Integer
-    Private _thickness As Double
+    Private _weightSum As Double
     Private _lineStyle As Integer
     Private _shearForce As Double
     Private _accumulatedValue As Double
@@ -250,13 +250,13 @@ Partial Friend NotInheritable Class ReportBuilder21
 
         Call LoadReportSettings()
 
-        ' A non-empty _outputFormat holds the message to show. Jumping to ShowMessage ends the run
+        ' A non-empty _errorMessage holds the message to show. Jumping to ShowMessage ends the run
         ' before the document is reset, so the page view is not refreshed on this path.
-        If Len(_outputFormat) > 0 Then GoTo ShowMessage
+        If Len(_errorMessage) > 0 Then GoTo ShowMessage
         Call BuildComparisonGroups()
         ' The check is repeated after grouping, so a message set at this point also stops the run
         ' before anything is written to the document.
-        If Len(_outputFormat) > 0 Then GoTo ShowMessage
+        If Len(_errorMessage) > 0 Then GoTo ShowMessage
         Call InitializeRulers()
 
         '~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~
@@ -373,7 +373,7 @@ ErrorHandler:
 ShowMessage:
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         ' The run ends here after the message. The cursor is already back to Default.
-        MsgBox(_outputFormat)
+        MsgBox(_errorMessage)
     End Sub
 
     ''' <summary>The rulers the report's tables use.</summary>
