@@ -41,7 +41,7 @@ Partial Friend NotInheritable Class AnalysisState2
     ''' the chosen codes, its group value, and its ratio (ReadRatio). A ratio outside the ratio
     ''' limits (compared in the report's scale) or, with the outlier rule, outside the fences
     ''' Q1 - k IQR and Q3 + k IQR of all ratios read (k the rule's multiplier, Median) is set aside
-    ''' in RemovedValues(1 To RightOffset) with its reasons. The others are the study's sales:
+    ''' in RemovedValues(1 To RemovedSaleCount) with its reasons. The others are the study's sales:
     ''' Observations (ratios), XValues (appraised), ZValues (sale prices), SelectedRows and
     ''' LevelCodes, with the levels' names in GroupLabels (0 for all sales).
     ''' </summary>
@@ -92,7 +92,7 @@ Partial Friend NotInheritable Class AnalysisState2
             lowerFence = q1 - Median * (q3 - q1)
             upperFence = q3 + Median * (q3 - q1)
         End If
-        RightOffset = 0
+        RemovedSaleCount = 0
         ReDim RemovedValues(0)
         Dim kept As New List(Of Integer)
         For i As Integer = 0 To ratios.Count - 1
@@ -103,9 +103,9 @@ Partial Friend NotInheritable Class AnalysisState2
             If reason1 = "" AndAlso reason2 = "" Then
                 kept.Add(i)
             Else
-                RightOffset += 1
-                ReDim Preserve RemovedValues(RightOffset)
-                With RemovedValues(RightOffset)
+                RemovedSaleCount += 1
+                ReDim Preserve RemovedValues(RemovedSaleCount)
+                With RemovedValues(RemovedSaleCount)
                     .Row = rows(i) : .Group = groups(i) : .RatioValue = ratios(i) : .Reason1 = reason1 : .Reason2 = reason2
                 End With
             End If
@@ -190,9 +190,9 @@ Partial Friend NotInheritable Class AnalysisState2
     ''' of squared deviations from the mean (_residuals), of A, S, A², AS and S² (DataY, DataZ, DataW,
     ''' DataU, DataV); mean, median, weighted mean (sum A / sum S) in WeightVector, ClassWidths
     ''' (median also in _totals) and TransformedValues; the sum of absolute deviations from the
-    ''' median (PercentValues, SampleValues: the COD's numerator); the count within Offset percent
+    ''' median (PercentValues, SampleValues: the COD's numerator); the count within WithinPercent percent
     ''' of the median (RowIndices); the standard deviation (GroupMeans) and coefficient of variation
-    ''' in percent (GroupVariances); the trimmed sum of the Angle percent trimmed mean
+    ''' in percent (GroupVariances); the trimmed sum of the TrimPercent percent trimmed mean
     ''' (Coefficients); the order-statistic limits of the median (PredictedValues, ObservedSeries);
     ''' the medians of A and S (RowMeans, RowSums); the normality tests and the regressions.
     ''' </summary>
@@ -218,7 +218,7 @@ Partial Friend NotInheritable Class AnalysisState2
         For j As Integer = 1 To n
             _residuals(cell) += (r(j) - mean) ^ 2
             SampleValues(cell) += Math.Abs(r(j) - med)
-            If Math.Abs(r(j) - med) <= Offset / 100 * Math.Abs(med) Then RowIndices(cell) += 1
+            If Math.Abs(r(j) - med) <= WithinPercent / 100 * Math.Abs(med) Then RowIndices(cell) += 1
             For p As Integer = 2 To 4
                 moments(p) += (r(j) - mean) ^ p / n
             Next
@@ -237,9 +237,9 @@ Partial Friend NotInheritable Class AnalysisState2
         Dim sd As Double = If(n > 1, Math.Sqrt(_residuals(cell) / (n - 1)), 0)
         GroupMeans(cell) = sd
         GroupVariances(cell) = If(mean <> 0, 100 * sd / mean, MissingValue)
-        ' Trimmed sum: Angle percent of n off each end, fractional end values weighted in part, so
-        ' that the divisor is n (1 - 2 Angle / 100).
-        Dim trim As Double = n * Angle / 100
+        ' Trimmed sum: TrimPercent percent of n off each end, fractional end values weighted in part, so
+        ' that the divisor is n (1 - 2 TrimPercent / 100).
+        Dim trim As Double = n * TrimPercent / 100
         Dim whole As Integer = CInt(Math.Floor(trim))
         For j As Integer = whole + 1 To n - whole
             Coefficients(cell) += r(order(j))
@@ -290,7 +290,7 @@ Partial Friend NotInheritable Class AnalysisState2
 
     ''' <summary>
     ''' The regressions of a cell: the price-related bias (CandidateModels: (r - median) / median on
-    ''' log2 of the value proxy A / (2 median) + S / 2, limits at Height percent, tested at MinValue),
+    ''' log2 of the value proxy A / (2 median) + S / 2, limits at ConfidencePercent percent, tested at MinValue),
     ''' and the ratio on the sale price (PrimaryRegressions), on the appraised value (ReducedModels)
     ''' and on the value proxy (FullModels), with the probabilities of their Spearman correlations.
     ''' </summary>
@@ -302,7 +302,7 @@ Partial Friend NotInheritable Class AnalysisState2
             bias(j) = (r(j) - med) / med
         Next
         ' Each is fitted when its section is on, which reads its levels.
-        If ShowFooter <> 0 OrElse Ceiling <> 0 Then Communalities(cell) = FitRatioLine(CandidateModels(cell), n, logProxy, bias, 1 - Height / 100, MinValue)
+        If ShowFooter <> 0 OrElse Ceiling <> 0 Then Communalities(cell) = FitRatioLine(CandidateModels(cell), n, logProxy, bias, 1 - ConfidencePercent / 100, MinValue)
         If MarginFlag <> 0 Then Loadings(cell) = FitRatioLine(PrimaryRegressions(cell), n, s, r, FootnoteValue, FootnoteValue)
         If AlignFlag <> 0 Then Eigenvalues(cell) = FitRatioLine(ReducedModels(cell), n, a, r, AlternateSignificanceThreshold, AlternateSignificanceThreshold)
         If IndentFlag <> 0 Then Scores(cell) = FitRatioLine(FullModels(cell), n, proxy, r, NoteValue, NoteValue)

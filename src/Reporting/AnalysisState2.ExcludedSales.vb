@@ -10,7 +10,7 @@ Partial Friend NotInheritable Class AnalysisState2
     Private Sub WriteExcludedSales()
         Dim lsGroup As String
 
-        If RightOffset < 1 Then
+        If RemovedSaleCount < 1 Then
             ReportSettings.PageLayout.OutputWidth = 9
             _sheet.FirstSectionTitle = 1
             _sheet.TitleRuler = _rulers(1)
@@ -42,9 +42,9 @@ Partial Friend NotInheritable Class AnalysisState2
         Else
             _sheet.FirstSectionTitle = 1
             _sectionState = 0
-            ' Rounding doubles as the loop index. RemovedValues is read from 1 to RightOffset, so
-            ' element 0 is never used and the array needs at least RightOffset + 1 elements.
-            For Rounding = 1 To RightOffset
+            ' Rounding doubles as the loop index. RemovedValues is read from 1 to RemovedSaleCount, so
+            ' element 0 is never used and the array needs at least RemovedSaleCount + 1 elements.
+            For Rounding = 1 To RemovedSaleCount
                 ' A _sectionState of 0 means a page header is due. It is set to 1 once the header
                 ' is written and reset at the page-limit check below.
                 If _sectionState = 0 Then

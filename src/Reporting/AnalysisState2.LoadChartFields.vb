@@ -10,14 +10,14 @@ Namespace Reporting
             FontFlag = ExtraSettings(23).Values(0)
             Capacity = ExtraSettings(25).Values(0)
             SectionIndex = ExtraSettings(27).Values(0)
-            ' A nonzero Integer counts as True. When it is zero, Offset, CategoryName, Angle and
-            ' Caption keep whatever they held before.
+            ' A nonzero Integer counts as True. When it is zero, WithinPercent, WithinPercentText, TrimPercent and
+            ' TrimPercentText keep whatever they held before.
             If SectionIndex Then
-                Offset = MathHelper.ReadDouble(ExtraSettings(132).Values(0))
-                CategoryName = Format(Offset, "") &
+                WithinPercent = MathHelper.ReadDouble(ExtraSettings(132).Values(0))
+                WithinPercentText = Format(WithinPercent, "") &
                     StringTable.GetString(29085)
-                Angle = MathHelper.ReadDouble(ExtraSettings(134).Values(0))
-                Caption = Format(Angle, "") &
+                TrimPercent = MathHelper.ReadDouble(ExtraSettings(134).Values(0))
+                TrimPercentText = Format(TrimPercent, "") &
             StringTable.GetString(29085)
             End If
             Floor = ExtraSettings(150).Values(0)
@@ -29,8 +29,8 @@ Namespace Reporting
             ' Ceiling is nonzero.
             If ShowFooter = 0 And Ceiling = 0 Then
             Else
-                Height = MathHelper.ReadDouble(ExtraSettings(29).Values(0))
-                ColorName = Format(Height, "") &
+                ConfidencePercent = MathHelper.ReadDouble(ExtraSettings(29).Values(0))
+                ConfidencePercentText = Format(ConfidencePercent, "") &
                             StringTable.GetString(29085)
 
                 MinValue = MathHelper.ReadDouble(ExtraSettings(30).Values(0))
@@ -157,9 +157,9 @@ Namespace Reporting
 
             ' This captures the CellWriter count at the time of the call, so the result depends on
             ' how many cells have already been written.
-            BottomOffset = CellWriter.GetCount()
+            CaseRowCount = CellWriter.GetCount()
             ColumnWidth = 1
-            RowHeight = BottomOffset
+            RowHeight = CaseRowCount
             ' These are read outside any flag check. Setting 30 is the same slot that MinValue
             ' reads only when its flags are set.
             LowerAxisValue = MathHelper.ReadDouble(ExtraSettings(30).Values(0))

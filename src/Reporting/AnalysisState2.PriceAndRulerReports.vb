@@ -40,7 +40,7 @@ Partial Friend NotInheritable Class AnalysisState2
             Intercept = 100 / CriticalValue * _
                   Math.Sqrt((Math.Pow(_deviations(_itemIndex) / _sampleSize, 2)))
             'graphics.
-            Wedge = _sampleSize * (1 - (2 * Angle / 100))
+            Wedge = _sampleSize * (1 - (2 * TrimPercent / 100))
             'write file.
             _rowValues(2) = _sampleSize
             ' The per-sample average is the total divided by the count.

@@ -22,7 +22,7 @@ Partial Friend NotInheritable Class AnalysisState2
             TStatistic = DataY(_itemIndex) / DataZ(_itemIndex)
             Alpha = DataY(_itemIndex) / _sampleSize
             Multiplier = DataZ(_itemIndex) / _sampleSize
-            Wedge = _sampleSize * (1 - 2 * Angle / 100)
+            Wedge = _sampleSize * (1 - 2 * TrimPercent / 100)
             _rowValues(2) = _sampleSize
             _rowValues(3) = ValueFormatter.FormatValue(_scaleFactor * _totals(_itemIndex), AppraisalFormat.RatioStats)
             _rowValues(4) = ValueFormatter.FormatValue(_scaleFactor * PredictedValues(_itemIndex), AppraisalFormat.RatioStats)
@@ -109,7 +109,7 @@ Partial Friend NotInheritable Class AnalysisState2
         ReportPrinter.SetRulerTenTabStops(_rulers(7), 11, 0.5, 2, 2.9, 3.6, 4.25, 4.9, 5.6, 6.3, 6.95, 7.6, 7.9, 0, 1, 1, 1, 1, 1, 1, 1, 1, 1, 1)
         ReportPrinter.ApplyTabStops(_rulers(7), _sheet)
         'Print Report Text
-        ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, "", 0, "", 0, StringTable.GetString(1301087), 0, StringTable.GetString(800326), 0, StringTable.GetString(915714) & ColorName & StringTable.GetString(1303238), 0, "", 0, _sheet)
+        ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, "", 0, "", 0, StringTable.GetString(1301087), 0, StringTable.GetString(800326), 0, StringTable.GetString(915714) & ConfidencePercentText & StringTable.GetString(1303238), 0, "", 0, _sheet)
         ReportPrinter.WriteRow("", 0, "", 0, "", 0, "", 0, "", 0, "", 0, StringTable.GetString(837063), 0, StringTable.GetString(83496), 0, StringTable.GetString(1303255), 0, "", 0, _sheet)
         ReportPrinter.WriteRow(HeaderText2, 0, "", 0, StringTable.GetString(803074), 0, StringTable.GetString(1301087), 0, StringTable.GetString(850687), 0, "", 0, StringTable.GetString(348075), 0, StringTable.GetString(1303296), 0, StringTable.GetString(1303311), 0, "", 0, _sheet)
         ReportPrinter.WriteRow(FooterText, 0, StringTable.GetString(623777), 0, StringTable.GetString(201047), 0, StringTable.GetString(837063), 0, StringTable.GetString(340974), 0, StringTable.GetString(955391), 0, StringTable.GetString(817308), 0, StringTable.GetString(1119113) & NoteText & StringTable.GetString(36888), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, _sheet)

@@ -78,8 +78,8 @@ Partial Friend NotInheritable Class AnalysisState2
 
     ''' <summary>
     ''' The headings of the ratio statistics table (WriteRatioReport): the level, n, mean, median,
-    ''' weighted mean, concentration (within CategoryName of the median), COD, PRD, standard
-    ''' deviation, COV and trimmed mean (Caption). Only the headings the program's other tables
+    ''' weighted mean, concentration (within WithinPercentText of the median), COD, PRD, standard
+    ''' deviation, COV and trimmed mean (TrimPercentText). Only the headings the program's other tables
     ''' give these statistics are written; the others are hidden strings this build cannot name.
     ''' </summary>
     Private Sub BuildSecondPage()
@@ -90,7 +90,7 @@ Partial Friend NotInheritable Class AnalysisState2
         ReportPrinter.ApplyFormatting(_sheet, 1, 1)
         ReportPrinter.WriteSection(StringTable.GetString(824648), StringTable.GetString(824648), 0, _sheet)
         ReportPrinter.WriteBlankLine(_sheet)
-        ReportPrinter.WriteRow(HeaderText2, 0, "", 0, "", 0, "", 0, StringTable.GetString(1301078), 0, CategoryName, 0, "", 0, "", 0, "", 0, "", 0, Caption, 0, _sheet)
+        ReportPrinter.WriteRow(HeaderText2, 0, "", 0, "", 0, "", 0, StringTable.GetString(1301078), 0, WithinPercentText, 0, "", 0, "", 0, "", 0, "", 0, TrimPercentText, 0, _sheet)
         ReportPrinter.WriteRow(FooterText, 0, StringTable.GetString(623777), 0, StringTable.GetString(204463), 0, StringTable.GetString(11433), 0, StringTable.GetString(204463), 0, "", 0, "", 0, "", 0, "", 0, "", 0, StringTable.GetString(204463), 0, _sheet)
         ReportPrinter.ApplyFormatting(_sheet, 0, 0)
     End Sub

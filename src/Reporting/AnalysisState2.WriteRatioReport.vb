@@ -36,8 +36,8 @@ Partial Friend NotInheritable Class AnalysisState2
             ' Sqrt of the square is the absolute value. With CriticalValue 0.95 and a deviation
             ' over count of 0.02, Intercept is about 2.105, shown as 210.5 in column 8.
             Intercept = 100 / CriticalValue * Math.Sqrt((_deviations(_itemIndex) / _sampleSize) ^ 2)
-            ' With 20 sales and Angle 10, Wedge is 20 * 0.8 = 16, the divisor for column 11.
-            Wedge = _sampleSize * (1 - 2 * Angle / 100)
+            ' With 20 sales and TrimPercent 10, Wedge is 20 * 0.8 = 16, the divisor for column 11.
+            Wedge = _sampleSize * (1 - 2 * TrimPercent / 100)
             _rowValues(2) = _sampleSize
             _rowValues(3) = ValueFormatter.FormatValue(_scaleFactor * WeightVector(_itemIndex), AppraisalFormat.RatioStats)
             _rowValues(4) = ValueFormatter.FormatValue(_scaleFactor * ClassWidths(_itemIndex), AppraisalFormat.RatioStats)
@@ -111,7 +111,7 @@ Partial Friend NotInheritable Class AnalysisState2
             Else
                 ReportPrinter.WriteBlankLine(_sheet)
             End If
-            ReportPrinter.WriteCells(CategoryName & StringTable.GetString(1301843) & CategoryName & StringTable.GetString(1301973), 0, _sheet)
+            ReportPrinter.WriteCells(WithinPercentText & StringTable.GetString(1301843) & WithinPercentText & StringTable.GetString(1301973), 0, _sheet)
             ReportPrinter.WriteCells(StringTable.GetString(1302004), 0, _sheet)
             ' Plain-ratio reports get an extra note line after each of these two notes.
             If _ratioType = FENBEFEN.Enums._RatioType.Ratios Then
@@ -123,7 +123,7 @@ Partial Friend NotInheritable Class AnalysisState2
             End If
             ReportPrinter.WriteCells(StringTable.GetString(1302356), 0, _sheet)
             ReportPrinter.WriteCells(StringTable.GetString(1302451), 0, _sheet)
-            ReportPrinter.WriteCells(Caption & StringTable.GetString(1302564) & Caption & StringTable.GetString(1302591) & Caption & StringTable.GetString(1302652), 0, _sheet)
+            ReportPrinter.WriteCells(TrimPercentText & StringTable.GetString(1302564) & TrimPercentText & StringTable.GetString(1302591) & TrimPercentText & StringTable.GetString(1302652), 0, _sheet)
         End If
         ReportPrinter.WriteBlankLine(_sheet)
         ReportPrinter.WriteBlankLine(_sheet)

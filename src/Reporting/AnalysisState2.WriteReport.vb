@@ -34,35 +34,35 @@ Partial Friend NotInheritable Class AnalysisState2
             ' Only an exact 0.05 uses the 95% critical values. Every other level uses the 99%
             ' ones.
             If GridStepValue = 0.05 Then
-                ' The verdict text goes into PlotTitle and FontName, which become columns 7 and 8.
+                ' The verdict text goes into SkewnessVerdict and KurtosisVerdict, which become columns 7 and 8.
                 ' A statistic above its critical value is shown in red.
                 If NormalityResults(_itemIndex).Skewness > NormalityResults(_itemIndex).Sb1Crit95 Then
-                    PlotTitle = StringTable.GetString(1306031)
+                    SkewnessVerdict = StringTable.GetString(1306031)
                     ColTypeC(7) = Color.Red
                 Else
-                    PlotTitle = StringTable.GetString(1306044)
+                    SkewnessVerdict = StringTable.GetString(1306044)
                     ColTypeC(7) = Color.Black
                 End If
                 If NormalityResults(_itemIndex).Kurtosis > NormalityResults(_itemIndex).B2crit95 Then
-                    FontName = StringTable.GetString(1306031)
+                    KurtosisVerdict = StringTable.GetString(1306031)
                     ColTypeC(8) = Color.Red
                 Else
-                    FontName = StringTable.GetString(1306044)
+                    KurtosisVerdict = StringTable.GetString(1306044)
                     ColTypeC(8) = Color.Black
                 End If
             Else
                 If NormalityResults(_itemIndex).Skewness > NormalityResults(_itemIndex).Sb1Crit99 Then
-                    PlotTitle = StringTable.GetString(1306057)
+                    SkewnessVerdict = StringTable.GetString(1306057)
                     ColTypeC(7) = Color.Red
                 Else
-                    PlotTitle = StringTable.GetString(1306068)
+                    SkewnessVerdict = StringTable.GetString(1306068)
                     ColTypeC(7) = Color.Black
                 End If
                 If NormalityResults(_itemIndex).Kurtosis > NormalityResults(_itemIndex).B2crit99 Then
-                    FontName = StringTable.GetString(1306057)
+                    KurtosisVerdict = StringTable.GetString(1306057)
                     ColTypeC(8) = Color.Red
                 Else
-                    FontName = StringTable.GetString(1306068)
+                    KurtosisVerdict = StringTable.GetString(1306068)
                     ColTypeC(8) = Color.Black
                 End If
             End If
@@ -76,8 +76,8 @@ Partial Friend NotInheritable Class AnalysisState2
             ColTypeC(5) = ColorFor(NormalityResults(_itemIndex).ProbSkew, GridStepValue)
             _rowValues(6) = ValueFormatter.FormatValue(NormalityResults(_itemIndex).ProbKurt, AppraisalFormat.PVals)
             ColTypeC(6) = ColorFor(NormalityResults(_itemIndex).ProbKurt, GridStepValue)
-            _rowValues(7) = PlotTitle
-            _rowValues(8) = FontName
+            _rowValues(7) = SkewnessVerdict
+            _rowValues(8) = KurtosisVerdict
             _rowValues(9) = ValueFormatter.FormatValue(NormalityTests(_itemIndex).Sb1Prob, AppraisalFormat.PVals)
             ColTypeC(9) = ColorFor(NormalityTests(_itemIndex).Sb1Prob, GridStepValue)
             _rowValues(10) = ValueFormatter.FormatValue(NormalityTests(_itemIndex).B2prob, AppraisalFormat.PVals)

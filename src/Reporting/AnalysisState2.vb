@@ -59,16 +59,16 @@ Partial Friend NotInheritable Class AnalysisState2
     Private GroupCount As Integer
     Private ThresholdValue As Double
     Private DisplayLabel As String
-    Private Height As Double
-    Private ColorName As String
+    Private ConfidencePercent As Double
+    Private ConfidencePercentText As String
     ''' <summary>
     ''' This field is separate from SampleSize. VB ignores case, but the leading underscore makes
     ''' the names differ, so setting one leaves the other unchanged.
     ''' </summary>
     Private _sampleSize As Integer
     Private RowIndices() As Integer
-    Private Offset As Double
-    Private CategoryName As String
+    Private WithinPercent As Double
+    Private WithinPercentText As String
     Private Margin As Double
     Private Spacing As Double
     Private PercentValues() As Double
@@ -138,7 +138,7 @@ Partial Friend NotInheritable Class AnalysisState2
     Private EndColumn As Integer
     Private ColumnSpan As Integer
     Private RowSpan As Integer
-    Private FontName As String
+    Private KurtosisVerdict As String
     Private LinRegOptions As Regression.LinRegOptionSet
     Private RegressionTerms() As Regression.RegressionTerm
     Private RegressionMatrix(,) As Double
@@ -199,7 +199,7 @@ Partial Friend NotInheritable Class AnalysisState2
     Private Quantile As Double
     Private Weight As Double
     Private WeightVector() As Double
-    Private PlotTitle As String
+    Private SkewnessVerdict As String
     Private SelectedRows() As Integer
     Private Effect As Double
     Private BetaValue As Double
@@ -247,8 +247,8 @@ Partial Friend NotInheritable Class AnalysisState2
     Private FooterRows As Integer
     Private FifthSectionCount As Integer
     Private PictureSectionCount As Integer
-    Private RightOffset As Integer
-    Private BottomOffset As Integer
+    Private RemovedSaleCount As Integer
+    Private CaseRowCount As Integer
     Private LevelCodes() As Integer
     Private LevelCount As Integer
     Private MaxLevel As Integer
@@ -375,8 +375,8 @@ Partial Friend NotInheritable Class AnalysisState2
     Private DataU() As Double
     Private ChartOptions As ReportTypes.AxisSettingsType
     Private Wedge As Double
-    Private Angle As Double
-    Private Caption As String
+    Private TrimPercent As Double
+    Private TrimPercentText As String
     Private Coefficients() As Double
     Private ExpressionText As String
     Private Upper As Double
