@@ -188,7 +188,7 @@ Partial Friend NotInheritable Class ReportBuilder21
 		If _shearForce > 0 Then _indicatedValues(4) = _indicatedValues(4) / _shearForce
 
 
-		If _offsetX > 0 Then Call CellWriter.WriteNumber(_indicatedValues(_reportMonth + 1), DataTypes(LabelIndex).Row, _offsetX)
+		If _storageColumn > 0 Then Call CellWriter.WriteNumber(_indicatedValues(_reportMonth + 1), DataTypes(LabelIndex).Row, _storageColumn)
 	End Sub
 	
 	Private Sub BuildRuler()

@@ -9,7 +9,7 @@ Namespace Reporting
         ''' </summary>
         Private Sub BuildComparisonGroups()
 
-            ReDim _valueBuffer(_historyDepth)
+            ReDim _valueBuffer(_maxVarNo)
 
             _digitsPrecision = 10
 
@@ -39,9 +39,9 @@ Namespace Reporting
 
                 If FilterEngine.IsRowAllowed(RowIndex) Then
 
-                    CellWriter.ReadRecord(RowIndex, _originY, _valueItems, _valueBuffer, _pageCapacity)
+                    CellWriter.ReadRecord(RowIndex, _valueCount, _valueItems, _valueBuffer, _pageCapacity)
 
-                    If MatchesCriteria(RowIndex, _offsetY, _valueBuffer, _leftComponent, _helpText, _flagBits, _noteTable, _matrixTable, _modelName, _gridRows, _secondaryLabelGrid, _secondaryValueGrid, _gridOriginRow, _headComponent, _bottomComponent) <> 0 Then
+                    If MatchesCriteria(RowIndex, _selectionMode, _valueBuffer, _leftComponent, _helpText, _flagBits, _noteTable, _matrixTable, _modelName, _gridRows, _secondaryLabelGrid, _secondaryValueGrid, _gridOriginRow, _headComponent, _bottomComponent) <> 0 Then
 
                         ' Matched rows pass 1 to CollectValidObservations, and the other rows pass
                         ' 0.

@@ -105,25 +105,25 @@ Partial Friend NotInheritable Class ReportBuilder21
             PriceFormat = StringTable.GetString(423381) + PriceFormat
         End If
         _panelIndex = CellWriter.GetCount()
-        _historyDepth = (1)
-        _originY = (0)
-        _originX = (50)
-        ' The descriptor array holds 51 entries, indices 0 to 50, and _originX passes that
+        _maxVarNo = (1)
+        _valueCount = (0)
+        _valueCapacity = (50)
+        ' The descriptor array holds 51 entries, indices 0 to 50, and _valueCapacity passes that
         ' capacity along with each descriptor added.
-        ReDim _valueItems(_originX)
+        ReDim _valueItems(_valueCapacity)
 
-        _offsetY = _sectionItems(130).ParagraphValues(0)
+        _selectionMode = _sectionItems(130).ParagraphValues(0)
         ' Mode 0 uses a single variable from item 1. Mode 1 uses item 127 with either criteria
         ' text or a second variable whose observations are counted. Any other mode uses only the
         ' criteria text in item 131.
-        Select Case _offsetY
+        Select Case _selectionMode
             Case 0
                 RecordIndex = SpecParser.ReadFirstValue(0, _sectionItems(1).ParagraphValues(0))
                 _leftComponent.VarNo = RecordIndex
                 _leftComponent.Label = CellWriter.GetVariableName(_componentCount, 0, 0, RecordIndex)
-                ObservationBuilder.AddVariableDescriptor(_originY, RecordIndex, _originX, _historyDepth, (2), _valueItems)
+                ObservationBuilder.AddVariableDescriptor(_valueCount, RecordIndex, _valueCapacity, _maxVarNo, (2), _valueItems)
                 ' Keeps the descriptor position of this variable for later lookups.
-                _leftIndex = _originY
+                _leftIndex = _valueCount
             Case 1
                 RecordIndex = SpecParser.ReadFirstValue(0, _sectionItems(127).ParagraphValues(0))
                 _headComponent.VarNo = RecordIndex
@@ -153,11 +153,11 @@ Partial Friend NotInheritable Class ReportBuilder21
         RecordIndex = SpecParser.ReadFirstValue(0, _sectionItems(23).ParagraphValues(0))
         SummaryRecord.ValueIndex = RecordIndex
         SummaryRecord.Label = CellWriter.GetVariableName(_componentCount, 0, 0, RecordIndex)
-        ObservationBuilder.AddVariableDescriptor(_originY, RecordIndex, _originX, _historyDepth, (2), _valueItems)
+        ObservationBuilder.AddVariableDescriptor(_valueCount, RecordIndex, _valueCapacity, _maxVarNo, (2), _valueItems)
         RecordIndex = SpecParser.ReadFirstValue(0, _sectionItems(82).ParagraphValues(0))
         CurrentRecord.ValueIndex = RecordIndex
         CurrentRecord.Label = CellWriter.GetVariableName(_componentCount, 0, 0, RecordIndex)
-        ObservationBuilder.AddVariableDescriptor(_originY, RecordIndex, _originX, _historyDepth, (2), _valueItems)
+        ObservationBuilder.AddVariableDescriptor(_valueCount, RecordIndex, _valueCapacity, _maxVarNo, (2), _valueItems)
         ' Footer settings are read only when spacing is enabled and a current variable is set.
         If ((_elementSpacing <> 0) AndAlso (CurrentRecord.ValueIndex > 0)) Then
             FooterRowEnd = _sectionItems(322).ParagraphValues(0)
@@ -184,12 +184,12 @@ Partial Friend NotInheritable Class ReportBuilder21
             ' example, ColumnIndex = 3 uses items 6 and 7.
             RecordIndex = SpecParser.ReadFirstValue(0, _sectionItems(ColumnIndex + ColumnIndex).ParagraphValues(0))
             If (RecordIndex > 0) Then
-                ObservationBuilder.AddVariableDescriptor(_originY, RecordIndex, _originX, _historyDepth, (2), _valueItems)
+                ObservationBuilder.AddVariableDescriptor(_valueCount, RecordIndex, _valueCapacity, _maxVarNo, (2), _valueItems)
                 ' _tableRows counts only variables that are set, so _backComponents holds them in
                 ' entries 1.._tableRows with no gaps.
                 _tableRows = _tableRows + (1)
                 _backComponents(_tableRows).VarNo = RecordIndex
-                _originY = _originY + 1
+                _valueCount = _valueCount + 1
                 _backComponents(_tableRows).Label = CellWriter.GetVariableName(_componentCount, 0, 0, RecordIndex)
                 _backComponents(_tableRows).Spec = Trim$(_sectionItems(ColumnIndex + ColumnIndex + (1)).ParagraphValues(0))
                 ObservationBuilder.ParseCriteria(_backComponents(_tableRows).Spec, _backComponents(_tableRows).CriteriaCount, _backComponents(_tableRows).CriteriaLabels, _backComponents(_tableRows).CriteriaValues, _errorMessage)
@@ -199,10 +199,10 @@ Partial Friend NotInheritable Class ReportBuilder21
         RecordIndex = SpecParser.ReadFirstValue(0, _sectionItems(20).ParagraphValues(0))
         _tertiaryComponent.VarNo = RecordIndex
         _tertiaryComponent.Label = CellWriter.GetVariableName(_componentCount, 0, 0, RecordIndex)
-        ObservationBuilder.AddVariableDescriptor(_originY, RecordIndex, _originX, _historyDepth, (2), _valueItems)
-        ' This marks the descriptor at the current _originY as a date. It depends on _originY not
+        ObservationBuilder.AddVariableDescriptor(_valueCount, RecordIndex, _valueCapacity, _maxVarNo, (2), _valueItems)
+        ' This marks the descriptor at the current _valueCount as a date. It depends on _valueCount not
         ' moving between the call above and this line.
-        _valueItems(_originY).InternalType = FENBEFEN.Enums._InternalType.Date
+        _valueItems(_valueCount).InternalType = FENBEFEN.Enums._InternalType.Date
         _currentValue.VarNo = SpecParser.ReadFirstValue(0, _sectionItems(20).ParagraphValues(0))
         _currentValue.InternalType = FENBEFEN.Enums._InternalType.Date
         UseDateColumn = (0)
@@ -267,7 +267,7 @@ Partial Friend NotInheritable Class ReportBuilder21
             ' = 1 uses items 25 and 26, and i = 17 uses items 57 and 58.
             RecordIndex = SpecParser.ReadFirstValue(0, _sectionItems((23) + ColumnIndex + ColumnIndex).ParagraphValues(0))
             If (RecordIndex > 0) Then
-                ObservationBuilder.AddVariableDescriptor(_originY, RecordIndex, _originX, _historyDepth, (2), _valueItems)
+                ObservationBuilder.AddVariableDescriptor(_valueCount, RecordIndex, _valueCapacity, _maxVarNo, (2), _valueItems)
                 ' Records is filled without gaps from index 1, so entries 1..DateXSimIndex are the
                 ' chosen variables and slot 0 is never used.
                 DateXSimIndex = DateXSimIndex + (1)
@@ -289,7 +289,7 @@ Partial Friend NotInheritable Class ReportBuilder21
         If (UseDateColumn <> 0) Then
             RecordIndex = SpecParser.ReadFirstValue(0, _sectionItems(20).ParagraphValues(0))
             If (RecordIndex > 0) Then
-                ObservationBuilder.AddVariableDescriptor(_originY, RecordIndex, _originX, _historyDepth, (2), _valueItems)
+                ObservationBuilder.AddVariableDescriptor(_valueCount, RecordIndex, _valueCapacity, _maxVarNo, (2), _valueItems)
                 DateXSimIndex = DateXSimIndex + (1)
                 Records(DateXSimIndex).VarNo = RecordIndex
                 Records(DateXSimIndex).Label = CellWriter.GetVariableName(_componentCount, 0, 0, RecordIndex)
@@ -318,8 +318,8 @@ Partial Friend NotInheritable Class ReportBuilder21
                 RecordIndex = SpecParser.ReadFirstValue(0, _sectionItems(305).ParagraphValues(0))
                 _rightComponent.VarNo = RecordIndex
                 _rightComponent.Label = CellWriter.GetVariableName(_componentCount, 0, 0, RecordIndex)
-                ObservationBuilder.AddVariableDescriptor(_originY, RecordIndex, _originX, _historyDepth, (2), _valueItems)
-                _rightIndex = _originY
+                ObservationBuilder.AddVariableDescriptor(_valueCount, RecordIndex, _valueCapacity, _maxVarNo, (2), _valueItems)
+                _rightIndex = _valueCount
             Case 2
                 RecordIndex = SpecParser.ReadFirstValue(0, _sectionItems(306).ParagraphValues(0))
                 _tailComponent.VarNo = RecordIndex
@@ -362,7 +362,7 @@ Partial Friend NotInheritable Class ReportBuilder21
                 ' A value that contains this marker is a list rule. The marker is removed before
                 ' the numeric parse, and a step size is read only for non-list rules.
                 If (InStr(FooterLine, StringTable.GetString(29085)) = 0) Then
-                    ObservationBuilder.AddVariableDescriptor(_originY, RecordIndex, _originX, _historyDepth, (2), _valueItems)
+                    ObservationBuilder.AddVariableDescriptor(_valueCount, RecordIndex, _valueCapacity, _maxVarNo, (2), _valueItems)
                     ColumnBase = ColumnBase + (1)
                     _adjustmentRules(ColumnBase).VarNo = RecordIndex
                     _adjustmentRules(ColumnBase).Label = CellWriter.GetVariableName(_componentCount, 0, 0, RecordIndex)
@@ -375,7 +375,7 @@ Partial Friend NotInheritable Class ReportBuilder21
                     _adjustmentRules(ColumnBase).StepSize = _sectionItems((399) + ColumnIndex + ColumnIndex).ParagraphValues(0)
                 Else
                     ValueFormatter.TrimText(FooterLine, StringTable.GetString(29085))
-                    ObservationBuilder.AddVariableDescriptor(_originY, RecordIndex, _originX, _historyDepth, (2), _valueItems)
+                    ObservationBuilder.AddVariableDescriptor(_valueCount, RecordIndex, _valueCapacity, _maxVarNo, (2), _valueItems)
                     ColumnBase = ColumnBase + (1)
                     _adjustmentRules(ColumnBase).VarNo = RecordIndex
                     _adjustmentRules(ColumnBase).Label = CellWriter.GetVariableName(_componentCount, 0, 0, RecordIndex)
@@ -400,14 +400,14 @@ Partial Friend NotInheritable Class ReportBuilder21
             ReDim _frontComponents(ColumnOffset)
             For ColumnIndex = (1) To ColumnOffset
                 RecordIndex = _indexBuffer(ColumnIndex)
-                ObservationBuilder.AddVariableDescriptor(_originY, RecordIndex, _originX, _historyDepth, (2), _valueItems)
+                ObservationBuilder.AddVariableDescriptor(_valueCount, RecordIndex, _valueCapacity, _maxVarNo, (2), _valueItems)
                 _frontComponents(ColumnIndex).ValueIndex = RecordIndex
                 _frontComponents(ColumnIndex).Label = CellWriter.GetVariableName(_componentCount, 0, 0, RecordIndex)
             Next ColumnIndex
         End If
         ' These four are plain values read from the options; no descriptors are added for them.
         _pageRange = SpecParser.ReadFirstValue(0, _sectionItems(349).ParagraphValues(0))
-        _offsetX = SpecParser.ReadFirstValue(0, _sectionItems(350).ParagraphValues(0))
+        _storageColumn = SpecParser.ReadFirstValue(0, _sectionItems(350).ParagraphValues(0))
         _printIndex = SpecParser.ReadFirstValue(0, _sectionItems(351).ParagraphValues(0))
         _reportSummaryRows = SpecParser.ReadFirstValue(0, _sectionItems(352).ParagraphValues(0))
     End Sub

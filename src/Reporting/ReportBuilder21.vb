@@ -64,8 +64,8 @@ Partial Friend NotInheritable Class ReportBuilder21
     Private _endOffset As Integer
     Private _windowWidth As Integer
     Private RowIndex As Integer
-    Private _originX As Integer
-    Private _originY As Integer
+    Private _valueCapacity As Integer
+    Private _valueCount As Integer
     Private _zoomLevel As Integer
     Private ColumnIndex As Integer
     Private LabelIndex As Integer
@@ -74,7 +74,7 @@ Partial Friend NotInheritable Class ReportBuilder21
     Private RowMap As Integer()
     Private CurrentItemId As Integer
     Private _variableInfo As ImportModels.VarInfoType
-    Private _historyDepth As Integer
+    Private _maxVarNo As Integer
     Private NumericValues As Double()
     Private _meanValue As Double
     Private _deviation As Double
@@ -153,8 +153,8 @@ Partial Friend NotInheritable Class ReportBuilder21
     Private _printIndex As Integer
     Private _reportSummaryRows As Integer
     Private _pageRange As Integer
-    Private _offsetX As Integer
-    Private _offsetY As Integer
+    Private _storageColumn As Integer
+    Private _selectionMode As Integer
     Private _gridOriginRow As Integer
     Private _gridOriginColumn As Integer
     Private _weightSum As Double
