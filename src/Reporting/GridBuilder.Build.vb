@@ -4,7 +4,7 @@ Partial Friend NotInheritable Class GridBuilder
     Dim AltLabels As String()
     Dim _currentLabel As String
     Dim ResultGrid As Object(,)
-    Dim BaseOffset As Double
+    Dim CaseCount As Double
     Dim _normA As Double
     Dim _indexB As Integer
     Dim _errorCount As Integer
@@ -59,15 +59,15 @@ Partial Friend NotInheritable Class GridBuilder
                 Select Case _formCode
                     Case 1, 2
                         ' Cells on and above the diagonal hold the raw scaled value, unformatted.
-                        ' Form 1 divides by BaseOffset-1, so with BaseOffset 10 a sum of 45 gives
+                        ' Form 1 divides by CaseCount-1, so with CaseCount 10 a sum of 45 gives
                         ' 5.
                         If _columnIndex2 >= _currentRow Then
                             MatrixPrinter.MapToBlockIndex(_rowMap(_currentRow), ColumnOrder(_columnIndex2), _retryCount, _colA)
                             If _formCode = 1 Then
                                 _cellValue = Grid(_retryCount, _colA)
-                                _cellValue /= BaseOffset - 1
+                                _cellValue /= CaseCount - 1
                             Else
-                                _cellValue = GridCounts(_retryCount, _colA) / Ratio
+                                _cellValue = GridCounts(_retryCount, _colA) / ErrorDf
                             End If
                             ResultGrid(_currentRow + 1, _columnIndex2 + 1 - 1) = _cellValue
                         Else
@@ -101,8 +101,8 @@ Partial Friend NotInheritable Class GridBuilder
                     Case 4
                         MatrixPrinter.MapToBlockIndex(_rowMap(_currentRow), (_rowMap(_currentRow)), _retryCount, _colA)
                         ' The weight is scaled by the standard deviation of the row variable. With
-                        ' a diagonal of 50 and Ratio 2, the weight is multiplied by 5.
-                        _cellValue = WeightMatrix(_currentRow, _columnIndex2) * Math.Sqrt(GridCounts(_retryCount, _colA) / Ratio)
+                        ' a diagonal of 50 and ErrorDf 2, the weight is multiplied by 5.
+                        _cellValue = WeightMatrix(_currentRow, _columnIndex2) * Math.Sqrt(GridCounts(_retryCount, _colA) / ErrorDf)
                         ResultGrid(_currentRow + 1, _columnIndex2 + 1 - 1) = ValueFormatter.FormatValue(_cellValue, StringTable.GetString(892374))
                     Case 5
                         ' The sum restarts for each cell. It runs over the first _sampleCount2
@@ -117,7 +117,7 @@ Partial Friend NotInheritable Class GridBuilder
                             _cellValue = GridCounts(_retryCount, _colA)
                             MatrixPrinter.MapToBlockIndex(_rowMap(_currentRow), (_rowMap(_currentRow)), _retryCount, _colA)
                             _normA = GridCounts(_retryCount, _colA)
-                            _standardizedWeight = WeightMatrix(_criticalSection, _columnIndex2) * Math.Sqrt(_termVariance / Ratio)
+                            _standardizedWeight = WeightMatrix(_criticalSection, _columnIndex2) * Math.Sqrt(_termVariance / ErrorDf)
                             _correlation = _cellValue / Math.Sqrt(_normA * SecondNorm)
                             _accumulator += _standardizedWeight * _correlation
                         Next
@@ -145,12 +145,12 @@ Partial Friend NotInheritable Class GridBuilder
                         ResultGrid(_currentRow + 1, _columnIndex2 + 1 - 1) = _cellValue
                     Case 9
                         ' Form 9 works on the difference Grid - GridCounts. The upper triangle is
-                        ' divided by Scale. The lower triangle is the correlation of the
+                        ' divided by HypothesisDf. The lower triangle is the correlation of the
                         ' differences, with the same Epsilon and NaN handling.
                         If _columnIndex2 >= _currentRow Then
                             MatrixPrinter.MapToBlockIndex(_rowMap(_currentRow), ColumnOrder(_columnIndex2), _retryCount, _colA)
                             _cellValue = Grid(_retryCount, _colA) - GridCounts(_retryCount, _colA)
-                            _cellValue /= Scale
+                            _cellValue /= HypothesisDf
                             ResultGrid(_currentRow + 1, _columnIndex2 + 1 - 1) = _cellValue
                         Else
                             MatrixPrinter.MapToBlockIndex(_rowMap(_currentRow), ColumnOrder(_columnIndex2), _retryCount, _colA)

@@ -182,7 +182,7 @@ Partial Friend NotInheritable Class GridBuilder
 
         ' The last group is the reference; the others store n times (group mean minus grand mean).
         _groupDf = TotalRows - 1
-        _printHeight = 1.0R / RowVector(TotalRows)
+        _lastGroupReciprocal = 1.0R / RowVector(TotalRows)
         _rotatedMatrix = New Double(TotalRows, SectionCount) {}
 
         For _sectionIndex = 1 To _groupDf
@@ -194,10 +194,10 @@ Partial Friend NotInheritable Class GridBuilder
         Next
 
         _demands = New Double(SectionCount) {}
-        ' Ratio is N minus the number of groups; for example, N = 30 with 3 groups gives 27.
-        BaseOffset = RowVector(0)
-        Scale = _groupDf
-        Ratio = BaseOffset - Scale - 1.0R
+        ' ErrorDf is N minus the number of groups; for example, N = 30 with 3 groups gives 27.
+        CaseCount = RowVector(0)
+        HypothesisDf = _groupDf
+        ErrorDf = CaseCount - HypothesisDf - 1.0R
 
         For _sectionIndex = 1 To SectionCount
             MatrixPrinter.MapToBlockIndex(_sectionIndex, (_sectionIndex), _rowIndex, _columnIndex)
@@ -214,7 +214,7 @@ Partial Friend NotInheritable Class GridBuilder
                     For _innerIndex = 1 To _groupDf
 
                         For _criticalSection = 1 To _groupDf
-                            _factorBias = _printHeight
+                            _factorBias = _lastGroupReciprocal
 
                             If _innerIndex = _criticalSection Then
                                 _factorBias = _factorBias + 1.0R / RowVector(_innerIndex)
@@ -231,7 +231,7 @@ Partial Friend NotInheritable Class GridBuilder
                     ' Scaled only when N exceeds the group count, so the divisor is positive;
                     ' otherwise the cell stays 0.
                     If RowVector(0) > TotalRows Then
-                        _inputMatrix(_fillCount, _lineCount) = _matrixB(_fillCount, _lineCount) / Ratio
+                        _inputMatrix(_fillCount, _lineCount) = _matrixB(_fillCount, _lineCount) / ErrorDf
                     End If
 
                 End If

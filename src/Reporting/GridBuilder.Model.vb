@@ -5,8 +5,8 @@ Partial Friend NotInheritable Class GridBuilder
     Private Grid(,) As Double
     Private GridCounts(,) As Double
     Private _rotatedMatrix(,) As Double
-    Private Scale As Double
-    Private Ratio As Double
+    Private HypothesisDf As Double
+    Private ErrorDf As Double
     Private WeightMatrix(,) As Double
     Private Panel As FENBEFEN.PanelFrm
     Private _colIndex As Integer
@@ -53,11 +53,11 @@ Partial Friend NotInheritable Class GridBuilder
                 ' outer are filled.
                 MatrixPrinter.MapToBlockIndex(_columnMap(_sectionIndex), _columnMap(_innerIndex), _srcRow, _colIndex)
                 MatrixPrinter.MapToBlockIndex(_sectionIndex, _innerIndex, _dstRow, _dstColumn)
-                _projectionMatrix(_dstRow, _dstColumn) = GridCounts(_srcRow, _colIndex) / Ratio
+                _projectionMatrix(_dstRow, _dstColumn) = GridCounts(_srcRow, _colIndex) / ErrorDf
             Next
         Next
 
-        ' Values receives the eigenvalues of GridCounts / Ratio, and _covariance receives their
+        ' Values receives the eigenvalues of GridCounts / ErrorDf, and _covariance receives their
         ' eigenvectors.
         MatrixPrinter.ComputeEigenDecomposition(_sampleCount2, 0, _projectionMatrix, Values, _covariance)
         ' This must be a fresh zeroed matrix, since the loop below accumulates into it with +.
@@ -75,7 +75,7 @@ Partial Friend NotInheritable Class GridBuilder
             Next
         Next
 
-        ' Builds C' * ((Grid - GridCounts) / Scale) * C over the upper triangle, where C is the
+        ' Builds C' * ((Grid - GridCounts) / HypothesisDf) * C over the upper triangle, where C is the
         ' scaled matrix above. _accumulator holds one entry of the inner product.
         For _sectionIndex = 1 To _sampleCount2
             For _innerIndex = _sectionIndex To _sampleCount2
@@ -84,7 +84,7 @@ Partial Friend NotInheritable Class GridBuilder
                     _accumulator = 0.0
                     For _criticalSection = 1 To _sampleCount2
                         MatrixPrinter.MapToBlockIndex(_columnMap(_currentCol), _columnMap(_criticalSection), _sampleRow, _endRow)
-                        _accumulator += _covariance(_criticalSection, _innerIndex) * ((Grid(_sampleRow, _endRow) - GridCounts(_sampleRow, _endRow)) / Scale)
+                        _accumulator += _covariance(_criticalSection, _innerIndex) * ((Grid(_sampleRow, _endRow) - GridCounts(_sampleRow, _endRow)) / HypothesisDf)
                     Next
                     _projectionMatrix(_dstRow, _dstColumn) = _projectionMatrix(_dstRow, _dstColumn) + _covariance(_currentCol, _sectionIndex) * _accumulator
                 Next
@@ -129,7 +129,7 @@ Partial Friend NotInheritable Class GridBuilder
             If Values(_sectionIndex) < ReportSettings.Epsilon Then
                 Values(_sectionIndex) = 0.0
             Else
-                Values(_sectionIndex) = Values(_sectionIndex) * Scale / Ratio
+                Values(_sectionIndex) = Values(_sectionIndex) * HypothesisDf / ErrorDf
             End If
             TotalBase += Values(_sectionIndex)
             InitialValue *= 1.0 - Values(_sectionIndex) / (1.0 + Values(_sectionIndex))

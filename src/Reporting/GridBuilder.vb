@@ -32,7 +32,7 @@ Partial Friend NotInheritable Class GridBuilder
 	Private SectionLists() As ReportTypes.SectionListType, _adjustPending As Integer, _headerWritten As Integer, _columnMap() As Integer, Mode As Integer, _outputMode As Integer
 	Private _fileTitle As String, _graphValues() As Object, RowNames() As String, _factors() As Factors.FactorType
 	Private _activeIndex, _activeRow, _dashStyle, _fillCount, _lineCount, _markStyle, _padding, _pageCount, _printQuality, _printRows, _rightMargin, _ruleSetIndex, _sortKey, _spacing, _visibleCount As Integer
-	Private _cursorX, _factorBias, _factorError, _meanWeight, _printHeight, _printScale, _weightMean, _weightSum As Double
+	Private _cursorX, _factorBias, _factorError, _meanWeight, _lastGroupReciprocal, _printScale, _weightMean, _weightSum As Double
 	Private _barSums(), _barValues(), _factorMeans(), _pointValues() As Double, _legendObjects(,) As Object, _activeItem, _importPath As String
 
 #End Region
