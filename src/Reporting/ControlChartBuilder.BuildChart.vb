@@ -30,9 +30,9 @@ Partial Friend NotInheritable Class ControlChartBuilder
 		' SubgroupCount. In the second dimension (0 to 3), column 0 keeps the fixed value and
 		' columns 1 to 3 keep the computed estimates.
 		SubgroupCount = Parameters.CalcRows.NumSegments
-		ReDim _forceVector(SubgroupCount)
-		ReDim _displacements(SubgroupCount)
-		ReDim _rotations(SubgroupCount)
+		ReDim _subgroupSums(SubgroupCount)
+		ReDim _subgroupCounts(SubgroupCount)
+		ReDim _subgroupSumSquares(SubgroupCount)
 		ReDim _rowOrder(SubgroupCount)
 		ReDim _gridSpacing(SubgroupCount)
 		ReDim CenterFactors(SubgroupCount, 3)
@@ -119,8 +119,8 @@ Partial Friend NotInheritable Class ControlChartBuilder
 			Parameters.mincount(CurrentSubgroup) = Parameters.NumVars
 		Next
 		Parameters.MaxCount = 0
-		_yieldFactor = -1.7E+308
-		_creepFactor = 1.7E+308
+		_dataMax = -1.7E+308
+		_dataMin = 1.7E+308
 		NoteWriter.AppendText(_panel.RichTextBox_Notes, Captions(34))
 
 		If Parameters.InputType = 0 Then
@@ -202,7 +202,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
 						If Not _isEnabledFlags(_rowCount) Then
 							_gammaFactor = CDbl(_pendingValues(_rowCount))
 							_biasVector(_rowCount) = _gammaFactor
-							MathHelper.WidenRange(_gammaFactor, _creepFactor, _yieldFactor)
+							MathHelper.WidenRange(_gammaFactor, _dataMin, _dataMax)
 							MathHelper.WidenRange(_gammaFactor, _minStepSize, _maxIterationTolerance)
 							_alphaFactor += _biasVector(_rowCount)
 							_loadCaseIndex += 1
@@ -302,9 +302,9 @@ Partial Friend NotInheritable Class ControlChartBuilder
 							If CurrentSubgroup > 0 Then _sectionAreas(CurrentSubgroup) += XbarTypes(_chartIndex).SD
 						End If
 					ElseIf Not _isEnabledFlags(1) AndAlso CurrentSubgroup > 0 Then
-						_displacements(CurrentSubgroup) += 1.0#
-						_forceVector(CurrentSubgroup) += _biasVector(1)
-						_rotations(CurrentSubgroup) += _biasVector(1) * _biasVector(1)
+						_subgroupCounts(CurrentSubgroup) += 1.0#
+						_subgroupSums(CurrentSubgroup) += _biasVector(1)
+						_subgroupSumSquares(CurrentSubgroup) += _biasVector(1) * _biasVector(1)
 					End If
 				End If
 			Next Itel
@@ -381,7 +381,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
 								If Not _valueEntries(_rowCount).IsMissing Then
 									_gammaFactor = CDbl(_pendingValues(_valueEntries(_rowCount).VarNo))
 									_biasVector(_rowCount) = _gammaFactor
-									MathHelper.WidenRange(_gammaFactor, _creepFactor, _yieldFactor)
+									MathHelper.WidenRange(_gammaFactor, _dataMin, _dataMax)
 									MathHelper.WidenRange(_gammaFactor, _minStepSize, _maxIterationTolerance)
 									_alphaFactor += _biasVector(_rowCount)
 									_loadCaseIndex += 1
@@ -462,9 +462,9 @@ Partial Friend NotInheritable Class ControlChartBuilder
 									If CurrentSubgroup > 0 Then _sectionAreas(CurrentSubgroup) += XbarTypes(_chartIndex).SD
 								End If
 							ElseIf Not _valueEntries(1).IsMissing AndAlso CurrentSubgroup > 0 Then
-								_displacements(CurrentSubgroup) += 1.0#
-								_forceVector(CurrentSubgroup) += _biasVector(1)
-								_rotations(CurrentSubgroup) += _biasVector(1) * _biasVector(1)
+								_subgroupCounts(CurrentSubgroup) += 1.0#
+								_subgroupSums(CurrentSubgroup) += _biasVector(1)
+								_subgroupSumSquares(CurrentSubgroup) += _biasVector(1) * _biasVector(1)
 							End If
 						End If
 					End If
@@ -605,18 +605,18 @@ Partial Friend NotInheritable Class ControlChartBuilder
 					_sectionStresses(CurrentSubgroup, 3) = 0.0#
 					_sectionStresses(CurrentSubgroup, 2) = 0.0#
 
-					If _displacements(CurrentSubgroup) > 0.0# Then
-						' _forceVector is overwritten with the mean of the single values here.
-						_forceVector(CurrentSubgroup) = _forceVector(CurrentSubgroup) / _displacements(CurrentSubgroup)
+					If _subgroupCounts(CurrentSubgroup) > 0.0# Then
+						' _subgroupSums is overwritten with the mean of the single values here.
+						_subgroupSums(CurrentSubgroup) = _subgroupSums(CurrentSubgroup) / _subgroupCounts(CurrentSubgroup)
 						' Sample variance from running sums is (sum of squares - n*mean^2)/(n-1).
 						' Rounding can make it slightly negative, so it is floored at zero before
 						' the square root. The result is then divided by c4 for n individual
 						' values.
-						If _displacements(CurrentSubgroup) > 1.0# Then
-							_sectionStresses(CurrentSubgroup, 1) = (_rotations(CurrentSubgroup) - _forceVector(CurrentSubgroup) * _forceVector(CurrentSubgroup) * _displacements(CurrentSubgroup)) / (_displacements(CurrentSubgroup) - 1.0#)
+						If _subgroupCounts(CurrentSubgroup) > 1.0# Then
+							_sectionStresses(CurrentSubgroup, 1) = (_subgroupSumSquares(CurrentSubgroup) - _subgroupSums(CurrentSubgroup) * _subgroupSums(CurrentSubgroup) * _subgroupCounts(CurrentSubgroup)) / (_subgroupCounts(CurrentSubgroup) - 1.0#)
 							If _sectionStresses(CurrentSubgroup, 1) < 0.0# Then _sectionStresses(CurrentSubgroup, 1) = 0.0#
 							_sectionStresses(CurrentSubgroup, 1) = Math.Sqrt(_sectionStresses(CurrentSubgroup, 1))
-							_c4Factor = NormalDistribution.GetC4(_displacements(CurrentSubgroup))
+							_c4Factor = NormalDistribution.GetC4(_subgroupCounts(CurrentSubgroup))
 							_momentMatrix(CurrentSubgroup, 1) = _sectionStresses(CurrentSubgroup, 1) / _c4Factor
 						End If
 					End If

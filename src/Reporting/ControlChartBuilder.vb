@@ -60,8 +60,8 @@ Friend NotInheritable Partial Class ControlChartBuilder
     Dim D3Factor As Double
     Dim UpperScale As Double
     Dim _d3Value As Double
-    Dim _yieldFactor As Double
-    Dim _creepFactor As Double
+    Dim _dataMax As Double
+    Dim _dataMin As Double
     Dim Alignment As Integer
     Dim _elementCount As Integer
     Dim _memberIndices() As Integer
@@ -89,9 +89,9 @@ Friend NotInheritable Partial Class ControlChartBuilder
     Dim _columnCount As Integer
     Dim _levelCount As Integer
     Dim _stepCount As Integer
-    Dim _displacements() As Double
-    Dim _rotations() As Double
-    Dim _forceVector() As Double
+    Dim _subgroupCounts() As Double
+    Dim _subgroupSumSquares() As Double
+    Dim _subgroupSums() As Double
     Dim _plotInput As ReportTypes.ScatPlotInType
     Dim _sectionIndices() As Integer
     Dim _cycleCount As Integer
