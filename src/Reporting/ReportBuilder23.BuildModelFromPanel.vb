@@ -117,38 +117,38 @@ Partial Friend NotInheritable Class ReportBuilder23
 
         End Select
 
-        _blankValue = _rulerList(15).ParmString(0)
+        _numberFormat = _rulerList(15).ParmString(0)
         ' A setting of 1 maps to 0 and anything else to 2. The label loop below tests for 2.
-        If _blankValue = 1 Then
-            _blankValue = 0
+        If _numberFormat = 1 Then
+            _numberFormat = 0
         Else
-            _blankValue = 2
+            _numberFormat = 2
         End If
 
-        _maxIterations = 13
-        ReDim _labels(_maxIterations)
-        For _currentX = 1 To _maxIterations
+        _labelCount = 13
+        ReDim _labels(_labelCount)
+        For _currentX = 1 To _labelCount
             ' Reads the three-character slice for this position from a string table entry. For
             ' example, _currentX = 2 reads characters 4 to 6. A slice that Val reads as 0 skips
             ' the position.
             _colIndex = CInt(Val(Mid(StringTable.GetString(958384), 1 + (_currentX - 1) * 3, 3)))
             If _colIndex > 0 Then
-                _levelCount = _rulerList(_colIndex).ParmString(0)
-                Select Case _levelCount
+                _decimalsChoice = _rulerList(_colIndex).ParmString(0)
+                Select Case _decimalsChoice
                     Case 0
-                        If _blankValue = 2 Then
+                        If _numberFormat = 2 Then
                             _labels(_currentX) = StringTable.GetString(180486)
                         Else
                             _labels(_currentX) = StringTable.GetString(949498)
                         End If
                     Case Else
-                        _labels(_currentX) = IndexHelper.GetDecimalFormat(_levelCount - 1, 20, True)
+                        _labels(_currentX) = IndexHelper.GetDecimalFormat(_decimalsChoice - 1, 20, True)
                 End Select
             End If
         Next
 
-        MathHelper.ReadAlpha(_rulerList(205).ParmString(0), _analysis.Alpha, _maxRow)
-        MathHelper.ReadAlpha(_rulerList(209).ParmString(0), _analysis.Alpha2, _maxRow)
+        MathHelper.ReadAlpha(_rulerList(205).ParmString(0), _analysis.Alpha, _parseStatus)
+        MathHelper.ReadAlpha(_rulerList(209).ParmString(0), _analysis.Alpha2, _parseStatus)
         ' Two-sided: the quantile is taken at Alpha/2 and made positive. For Alpha = 0.05 this
         ' gives about 1.96, and ConfLevel formats 100 * 0.95 = 95.
         _analysis.ZValue = Math.Abs(NormalDistribution.ComputeNormalQuantile(_analysis.Alpha / 2))
@@ -271,13 +271,13 @@ Partial Friend NotInheritable Class ReportBuilder23
 
         ReDim _args(_analysis.NumVrs)
 
-        _colorIndex = 0
+        _maxVarNo = 0
         For _currentX = 1 To _analysis.NumVrs
             _analysis.Model.VLab(_currentX) = ColumnWriter.FormatFactor(_analysis.Model.Vars(_currentX), _legendPosition, 0)
             _args(_currentX) = _analysis.Model.Vars(_currentX).Var.Clone
-            ' Leaves _colorIndex at the highest VarNo among the model variables.
-            If _colorIndex < _analysis.Model.Vars(_currentX).Var.VarNo Then
-                _colorIndex = _analysis.Model.Vars(_currentX).Var.VarNo
+            ' Leaves _maxVarNo at the highest VarNo among the model variables.
+            If _maxVarNo < _analysis.Model.Vars(_currentX).Var.VarNo Then
+                _maxVarNo = _analysis.Model.Vars(_currentX).Var.VarNo
             End If
         Next
 
@@ -328,17 +328,17 @@ Partial Friend NotInheritable Class ReportBuilder23
             GoTo ErrHandler2
         End If
 
-        ' _rowCount becomes the largest observation count over the model variables. Fewer than 2
+        ' _dataRowCount becomes the largest observation count over the model variables. Fewer than 2
         ' rows stops the run.
-        _patternIndex = CellWriter.GetCount()
-        _rowCount = 0
+        _sheetRowCount = CellWriter.GetCount()
+        _dataRowCount = 0
         For _currentX = 1 To _analysis.NumVrs
-            _recordCount = CellWriter.CountObservations(_analysis.Model.Vars(_currentX).Var.VarNo, _patternIndex)
-            If _recordCount > _rowCount Then
-                _rowCount = _recordCount
+            _recordCount = CellWriter.CountObservations(_analysis.Model.Vars(_currentX).Var.VarNo, _sheetRowCount)
+            If _recordCount > _dataRowCount Then
+                _dataRowCount = _recordCount
             End If
         Next
-        If _rowCount < 2 Then
+        If _dataRowCount < 2 Then
             _analysis.ErrorFound = StringTable.GetString(940610)
             GoTo ErrHandler2
         End If

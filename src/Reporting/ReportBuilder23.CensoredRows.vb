@@ -93,7 +93,7 @@ Partial Friend NotInheritable Class ReportBuilder23
                         ReportPrinter.ApplyFormatting(_header, 0, 0)
                     End If
 
-                    ReportPrinter.WriteRow(_rowValues(1), _blankValue, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), _blankValue, _rowValues(5), _blankValue, _rowValues(6), _blankValue, _rowValues(7), _blankValue, _rowValues(8), _blankValue, _header)
+                    ReportPrinter.WriteRow(_rowValues(1), _numberFormat, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), _numberFormat, _rowValues(5), _numberFormat, _rowValues(6), _numberFormat, _rowValues(7), _numberFormat, _rowValues(8), _numberFormat, _header)
 
                     _linesOnPage = _linesOnPage + 1
                     ' Once the current page reaches the limit, the next listed row starts with a
@@ -112,18 +112,18 @@ Partial Friend NotInheritable Class ReportBuilder23
         If _analysis.RecordCount > ReportSettings.MaxRows Then
             Exit Sub
         End If
-        _markerSize = 3
+        _blockSize = 3
         _header.FirstSectionTitle = 1
         ' Predictors are listed three per block, each block going through BuildReport once. With 7
         ' active predictors the blocks are 1-3, 4-6 and 7-7. With none, nothing is written.
-        For _fontSize = 1 To _coxModel.NumActiveXs Step _markerSize
-            _firstIndex = _fontSize
-            _lastIndex = _firstIndex + _markerSize - 1
+        For _blockStart = 1 To _coxModel.NumActiveXs Step _blockSize
+            _firstIndex = _blockStart
+            _lastIndex = _firstIndex + _blockSize - 1
             If _lastIndex > _coxModel.NumActiveXs Then
                 _lastIndex = _coxModel.NumActiveXs
             End If
             BuildReport()
-        Next _fontSize
+        Next _blockStart
     End Sub
 
     Private Sub SetColumnFormats(ByVal firstSetting As Integer, ByVal secondSetting As Integer, ByVal thirdSetting As Integer, ByVal fourthSetting As Integer)

@@ -138,31 +138,31 @@ Partial Friend NotInheritable Class ReportBuilder23
                                     ' written, so the missing state carries through to the cell.
                                     If .H0 <> -1.7E+308 And .ExpXB <> -1.7E+308 Then
                                         ' Example: H0 = 0.5 and ExpXB = 2 store 1.0.
-                                        _meanSurvival = .H0 * .ExpXB
+                                        _sheetValue = .H0 * .ExpXB
                                     Else
-                                        _meanSurvival = -1.7E+308
+                                        _sheetValue = -1.7E+308
                                     End If
-                                    Call CellWriter.WriteNumber(_meanSurvival, _rowIndex2, _analysis.Store.SV(_currentX).FCol)
+                                    Call CellWriter.WriteNumber(_sheetValue, _rowIndex2, _analysis.Store.SV(_currentX).FCol)
                                 Case 7 ' S0
                                     Call CellWriter.WriteNumber(.S0, _rowIndex2, _analysis.Store.SV(_currentX).FCol)
                                 Case 8 ' S0^expxb
                                     ' Same missing-value rule as the H0*ExpXB item, applied before
                                     ' the exponent is taken.
                                     If .H0 <> -1.7E+308 And .ExpXB <> -1.7E+308 Then
-                                        _meanSurvival = -.H0 * .ExpXB
+                                        _sheetValue = -.H0 * .ExpXB
                                         ' The exponent is capped below 690 because Math.Exp near
                                         ' 710 overflows a Double. Capped rows get the missing
                                         ' marker. Example: H0 = 0.5 and ExpXB = 2 give exp(-1),
                                         ' about 0.368.
-                                        If _meanSurvival < 690 Then
-                                            _meanSurvival = Math.Exp(_meanSurvival)
+                                        If _sheetValue < 690 Then
+                                            _sheetValue = Math.Exp(_sheetValue)
                                         Else
-                                            _meanSurvival = -1.7E+308
+                                            _sheetValue = -1.7E+308
                                         End If
                                     Else
-                                        _meanSurvival = -1.7E+308
+                                        _sheetValue = -1.7E+308
                                     End If
-                                    Call CellWriter.WriteNumber(_meanSurvival, _rowIndex2, _analysis.Store.SV(_currentX).FCol)
+                                    Call CellWriter.WriteNumber(_sheetValue, _rowIndex2, _analysis.Store.SV(_currentX).FCol)
                                 Case 9 ' ResidC
                                     Call CellWriter.WriteNumber(.ResidC, _rowIndex2, _analysis.Store.SV(_currentX).FCol)
                                 Case 10 ' ResidM

@@ -39,16 +39,16 @@ Partial Friend NotInheritable Class ReportBuilder23
                 _probability = 0
                 _rowValues(2) = _currentX
             Else
-                _rowValues(2) = _poissonSummaries(_currentX).NumXs
-                _rowValues(3) = ValueFormatter.FormatValue(_poissonSummaries(_currentX).LogLike, _labels(6))
+                _rowValues(2) = _stepwiseSummaries(_currentX).NumXs
+                _rowValues(3) = ValueFormatter.FormatValue(_stepwiseSummaries(_currentX).LogLike, _labels(6))
                 ' Computed only when the step's log-likelihood beats the null model's; otherwise
                 ' it is 0, so the value stays in [0, 1).
-                If _analysis.LogLike0 < _poissonSummaries(_currentX).LogLike Then
+                If _analysis.LogLike0 < _stepwiseSummaries(_currentX).LogLike Then
                     ' Pseudo R-squared as 1 - exp(2/N * (LL0 - LL)), with N the regular plus extra
                     ' rows. Example: N = 100, LL0 = -120, LL = -110 gives 1 - exp(-0.2), about
                     ' 0.181.
                     _probability = 1 - Math.Exp(2 / (_analysis.NumRows + _analysis.NumExtraRows) * _
-                        (_analysis.LogLike0 - _poissonSummaries(_currentX).LogLike))
+                        (_analysis.LogLike0 - _stepwiseSummaries(_currentX).LogLike))
                 Else
                     _probability = 0
                 End If
@@ -58,8 +58,8 @@ Partial Friend NotInheritable Class ReportBuilder23
             ' column is the step-to-step change; it starts at 0.
             _rowValues(5) = ValueFormatter.FormatValue(_probability - _previousLogLike, _labels(13))
             _previousLogLike = _probability
-            Call ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _blankValue, _rowValues(3), _blankValue, _
-                _rowValues(4), _blankValue, _rowValues(5), _blankValue, _header)
+            Call ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _numberFormat, _rowValues(3), _numberFormat, _
+                _rowValues(4), _numberFormat, _rowValues(5), _numberFormat, _header)
             ' Resetting the count makes the next row reprint the title and column headings.
             If _linesOnPage = ReportSettings.PageLayout.PageLimit Or _currentX = _analysis.MaxStep Then
                 _linesOnPage = 0
@@ -69,19 +69,19 @@ Partial Friend NotInheritable Class ReportBuilder23
     End Sub
 
     Private Sub BuildLabelText()
-        _titleText = ""
+        _modelEquation = ""
         For _currentX = 1 To _coxModel.NumActiveXs
             ' The first term gets no joining text before it.
-            If Len(_titleText) = 0 Then
-                _titleText = Trim(CStr(_coxModel.B(_currentX))) & StringTable.GetString(193246) & _
+            If Len(_modelEquation) = 0 Then
+                _modelEquation = Trim(CStr(_coxModel.B(_currentX))) & StringTable.GetString(193246) & _
                     _analysis.DataSet.df(_coxModel.XDNum(_currentX)).Label
             Else
                 ' Only nonnegative coefficients get an explicit sign; negative ones already carry
                 ' a minus from CStr.
                 If _coxModel.B(_currentX) >= 0 Then
-                    _titleText = _titleText & StringTable.GetString(959485)
+                    _modelEquation = _modelEquation & StringTable.GetString(959485)
                 End If
-                _titleText = _titleText & StringTable.GetString(50054) & Trim(CStr(_coxModel.B(_currentX))) & _
+                _modelEquation = _modelEquation & StringTable.GetString(50054) & Trim(CStr(_coxModel.B(_currentX))) & _
                     StringTable.GetString(193246) & _analysis.DataSet.df(_coxModel.XDNum(_currentX)).Label
             End If
         Next _currentX
@@ -94,15 +94,15 @@ Partial Friend NotInheritable Class ReportBuilder23
         Call ReportPrinter.WriteSectionTitle(StringTable.GetString(867446), 0, _header)
         Call ReportPrinter.WriteBlankLine(_header)
         Call ReportPrinter.ApplyFormatting(_header, 0, 0)
-        _titleText = StringTable.GetString(959490) & _titleText & StringTable.GetString(561758)
-        Call ReportPrinter.WriteCells(_titleText, 0, _header)
+        _modelEquation = StringTable.GetString(959490) & _modelEquation & StringTable.GetString(561758)
+        Call ReportPrinter.WriteCells(_modelEquation, 0, _header)
         Call ReportPrinter.WriteBlankLine(_header)
         Call ReportPrinter.WriteCells(StringTable.GetString(959501), 0, _header)
         Call ReportPrinter.WriteCells(StringTable.GetString(959542), 0, _header)
         Call ReportPrinter.WriteCells(StringTable.GetString(959754), 0, _header)
         Call ReportPrinter.WriteCells(StringTable.GetString(959952), 0, _header)
         Call ReportPrinter.WriteSectionBreaks(_header)
-        _titleText = ""
+        _modelEquation = ""
     End Sub
 End Class
 End Namespace

@@ -5,13 +5,13 @@ Partial Friend NotInheritable Class ReportBuilder23
 	
 	Private Sub PrepareCoxData()
 		_errorText = ""
-		ReDim _annotationValues(_colorIndex)
-		ReDim _sortIndexes(_analysis.MaxNVar)
+		ReDim _recordValues(_maxVarNo)
+		ReDim _varNumbers(_analysis.MaxNVar)
 		For _currentX = 1 To _analysis.MaxNVar
-			_sortIndexes(_currentX) = _analysis.DataSet.Vars(_currentX).Var.VarNo
+			_varNumbers(_currentX) = _analysis.DataSet.Vars(_currentX).Var.VarNo
 		Next _currentX
 		ReDim _analysis.DataSet.Cat(_analysis.NumX)
-		ReDim _records(_rowCount)
+		ReDim _records(_dataRowCount)
 		_analysis.NCases = 0
 		_analysis.RowSub.Total = 0
 		_analysis.NMiss = 0
@@ -31,22 +31,22 @@ Partial Friend NotInheritable Class ReportBuilder23
 		_analysis.MaxT0 = -1.7E+308
 		_analysis.MinOutlier = 1.7E+308
 		_analysis.MinT0 = 1.7E+308
-		For _rowIndex2 = 1 To _rowCount
+		For _rowIndex2 = 1 To _dataRowCount
 			' Every 20 rows the UI is pumped and a progress note is appended.
 			If _rowIndex2 Mod 20 = 0 Then
 				ProgressReporter.DoEvents()
 				Call NoteWriter.AppendText(_notesPanel.RichTextBox_Notes, StringTable.GetString(920181) & CStr(_rowIndex2))
 			End If
 			If FilterEngine.IsRowAllowed(_rowIndex2) Then
-				Call CellWriter.ReadRecord(_rowIndex2, _analysis.MaxNVar, _args, _annotationValues, _exportFormat)
+				Call CellWriter.ReadRecord(_rowIndex2, _analysis.MaxNVar, _args, _recordValues, _missingCount)
 				' ReadRecord flags any missing value, but only covariates 1 to NumX+NumC make a
 				' row unusable. The flag is recomputed from them, and such rows are counted in
 				' NMiss.
-				If _exportFormat > 0 Then
-					_exportFormat = 0
+				If _missingCount > 0 Then
+					_missingCount = 0
 					For _currentX = 1 To _analysis.NumX + _analysis.NumC
 						If _args(_currentX).IsMissing Then
-							_exportFormat = 1
+							_missingCount = 1
 							Exit For
 						End If
 					Next _currentX
@@ -58,7 +58,7 @@ Partial Friend NotInheritable Class ReportBuilder23
 					' Censor codes: 1 is a failure, 0 is censored and -1 is an outlier. A blank
 					' status is always -1. Values matching neither the on nor the off code fall
 					' back to CensorType.
-					_categoryKey = UCase(Trim(CStr(_annotationValues(_analysis.NCen))))
+					_categoryKey = UCase(Trim(CStr(_recordValues(_analysis.NCen))))
 					If _categoryKey = "" Then
 						_censorFlag = -1
 					ElseIf _categoryKey = _analysis.CensorOnVal Then 
@@ -79,18 +79,18 @@ Partial Friend NotInheritable Class ReportBuilder23
 					End If
 				End If
 				If _analysis.NOrder > 0 Then
-					_bandwidth = CDbl(_annotationValues(_analysis.NOrder))
+					_bandwidth = CDbl(_recordValues(_analysis.NOrder))
 					If _bandwidth < 0 Then _bandwidth = 0
 				Else
 					_bandwidth = 0
 				End If
-				If _exportFormat = 0 Then
+				If _missingCount = 0 Then
 					_analysis.NCases = _analysis.NCases + 1
 					_analysis.RowSub.Total = _analysis.RowSub.Total + 1
 					With _records(_analysis.NCases)
 						.Row = _rowIndex2
 						.Censor = _censorFlag
-						.Time = CDbl(_annotationValues(_analysis.NTime))
+						.Time = CDbl(_recordValues(_analysis.NTime))
 						' A non-positive exit time is kept as time 0 and marked as an outlier, so
 						' it adds to NOut rather than the failure or censor tallies.
 						If .Time <= 0 Then
@@ -108,21 +108,21 @@ Partial Friend NotInheritable Class ReportBuilder23
 								_columnOffset = _currentX
 								' Continuous covariates occupy variable slots 1 to NumC.
 								' Categorical factors follow at NumC+1 onward.
-								.X(_columnOffset) = CDbl(_annotationValues(_sortIndexes(_currentX)))
+								.X(_columnOffset) = CDbl(_recordValues(_varNumbers(_currentX)))
 							Next _currentX
 						End If
 						If _analysis.NumX > 0 Then
 							For _catIndex = 1 To _analysis.NumX
-								_decimalPlaces = _catIndex + _analysis.NumC
-								With _analysis.DataSet.Vars(_decimalPlaces)
+								_factorVarIndex = _catIndex + _analysis.NumC
+								With _analysis.DataSet.Vars(_factorVarIndex)
 									' CI receives the raw level index from AddUniqueObject. It is
 									' remapped through CIS after all rows are read.
-									Call LogLinearModelHelpers.AddUniqueObject(_annotationValues(.Var.VarNo), .Var.DataType, _analysis.DataSet.Cat(_catIndex).NumC, _analysis.DataSet.Cat(_catIndex).C, _records(_analysis.RowSub.Total).CI(_catIndex))
+									Call LogLinearModelHelpers.AddUniqueObject(_recordValues(.Var.VarNo), .Var.DataType, _analysis.DataSet.Cat(_catIndex).NumC, _analysis.DataSet.Cat(_catIndex).C, _records(_analysis.RowSub.Total).CI(_catIndex))
 								End With
 							Next _catIndex
 						End If
 						If _analysis.NWeight > 0 Then
-							.Weight = CDbl(_annotationValues(_analysis.NWeight))
+							.Weight = CDbl(_recordValues(_analysis.NWeight))
 							' A non-positive weight also marks the row as an outlier, with weight
 							' 0.
 							If .Weight <= 0 Then

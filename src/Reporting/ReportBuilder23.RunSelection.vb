@@ -71,152 +71,152 @@ Partial Friend NotInheritable Class ReportBuilder23
             'reset to default
             If _analysis.MaxX > _analysis.DataSet.NumTerms Then _analysis.MaxX = _analysis.DataSet.NumTerms
             ' Initial capacity of the step log; it grows by 50 whenever the count passes it.
-            _symbolCode = 100
-            _poissonCount = 0
-            ReDim _poissonDetails(_symbolCode)
-            ReDim _poissonSummaries(_analysis.MaxX + 1)
+            _logCapacity = 100
+            _logRowCount = 0
+            ReDim _stepwiseDetails(_logCapacity)
+            ReDim _stepwiseSummaries(_analysis.MaxX + 1)
             _currentModel = CType(_coxModel.Clone(), Cox.CoxModelType)
             ' Close to the lowest Double so the first fitted log-likelihood always beats it. It is
             ' not reset per step, so a term is added only if it raises the best log-likelihood
             ' found so far.
             _yMinimum = -1.7E+308
-            For _bootstrapReps = 1 To _analysis.MaxX
-                _eventCount = 0
-                ' Lists the columns of the terms already flagged in Ss; _marginLeft is their
+            For _stepIndex = 1 To _analysis.MaxX
+                _bestTerm = 0
+                ' Lists the columns of the terms already flagged in Ss; _includedXCount is their
                 ' count, and candidate columns are written after them.
-                LogLinearModelHelpers.CollectDfVariables(_analysis.DataSet, _currentModel.XDNum, _analysis.Ss, _marginLeft)
-                _marginTop = 0
+                LogLinearModelHelpers.CollectDfVariables(_analysis.DataSet, _currentModel.XDNum, _analysis.Ss, _includedXCount)
+                _candidateDfCount = 0
                 For _termIndex = 1 To _analysis.DataSet.NumTerms
                     ' Only terms the helper reports as ready under the hierarchy are tried.
                     If LogLinearModelHelpers.IsTermReadyToAdd(_termIndex, _analysis.Hierarchy, _analysis.DataSet, _analysis.Ss) = 1 Then
-                        _colIndex = _marginLeft
+                        _colIndex = _includedXCount
                         'add free variable
-                        If _marginTop > 0 Then
-                            For _startYear = 1 To _marginTop
+                        If _candidateDfCount > 0 Then
+                            For _dfIndex = 1 To _candidateDfCount
                                 _colIndex = _colIndex + 1
                                 _currentModel.XDNum(_colIndex) = 0
-                            Next _startYear
+                            Next _dfIndex
                         End If
                         'not in model
                         'add the terms
-                        _colIndex = _marginLeft
-                        _marginTop = _analysis.DataSet.Terms(_termIndex).NumDF
-                        For _startYear = 1 To _marginTop
+                        _colIndex = _includedXCount
+                        _candidateDfCount = _analysis.DataSet.Terms(_termIndex).NumDF
+                        For _dfIndex = 1 To _candidateDfCount
                             _colIndex = _colIndex + 1
-                            _currentModel.XDNum(_colIndex) = _analysis.DataSet.Terms(_termIndex).df(_startYear)
-                        Next _startYear
+                            _currentModel.XDNum(_colIndex) = _analysis.DataSet.Terms(_termIndex).df(_dfIndex)
+                        Next _dfIndex
                         _currentModel.NumActiveXs = _colIndex
                         CoxRegressionMethods.FitModel(_analysis, _currentModel, _records, _notesPanel)
                         _analysis.LogLike0 = _currentModel.LogLike0
                         ' The first candidate fit also yields the null log-likelihood, which is
                         ' logged once as step 0.
-                        If _poissonCount = 0 Then
-                            _poissonCount = 1
-                            _poissonDetails(_poissonCount).Action = 0
-                            _poissonDetails(_poissonCount).Varin = 0
-                            _poissonDetails(_poissonCount).LogLike = _currentModel.LogLike0
-                            _poissonDetails(_poissonCount).MX = 0
-                            _poissonDetails(_poissonCount).NumTerms = 0
-                            _poissonSummaries(1).LogLike = _currentModel.LogLike0
-                            _poissonSummaries(1).NumTerms = 0
-                            _poissonSummaries(1).NumXs = 0
+                        If _logRowCount = 0 Then
+                            _logRowCount = 1
+                            _stepwiseDetails(_logRowCount).Action = 0
+                            _stepwiseDetails(_logRowCount).Varin = 0
+                            _stepwiseDetails(_logRowCount).LogLike = _currentModel.LogLike0
+                            _stepwiseDetails(_logRowCount).MX = 0
+                            _stepwiseDetails(_logRowCount).NumTerms = 0
+                            _stepwiseSummaries(1).LogLike = _currentModel.LogLike0
+                            _stepwiseSummaries(1).NumTerms = 0
+                            _stepwiseSummaries(1).NumXs = 0
                         End If
                         If _yMinimum < _currentModel.LogLike Then
                             _yMinimum = _currentModel.LogLike
-                            _eventCount = _termIndex
-                            _poissonSummaries(_bootstrapReps).LogLike = _currentModel.LogLike
-                            _poissonSummaries(_bootstrapReps).NumTerms = _bootstrapReps
-                            _poissonSummaries(_bootstrapReps).NumXs = _currentModel.NumActiveXs
+                            _bestTerm = _termIndex
+                            _stepwiseSummaries(_stepIndex).LogLike = _currentModel.LogLike
+                            _stepwiseSummaries(_stepIndex).NumTerms = _stepIndex
+                            _stepwiseSummaries(_stepIndex).NumXs = _currentModel.NumActiveXs
                             _reducedModel = CType(_currentModel.Clone(), Cox.CoxModelType)
                         End If
                     End If
                 Next _termIndex
                 ' No candidate improved the fit, so the best model so far is kept and selection
                 ' ends.
-                If _eventCount = 0 Then
+                If _bestTerm = 0 Then
                     _currentModel = CType(_reducedModel.Clone(), Cox.CoxModelType)
                     Exit For
                 Else
                     'add the best term to the model
-                    _poissonCount = _poissonCount + 1
+                    _logRowCount = _logRowCount + 1
                     ' Grow the step log before writing past its end.
-                    If _poissonCount > _symbolCode Then
-                        _symbolCode = _symbolCode + 50
-                        ReDim Preserve _poissonDetails(_symbolCode)
+                    If _logRowCount > _logCapacity Then
+                        _logCapacity = _logCapacity + 50
+                        ReDim Preserve _stepwiseDetails(_logCapacity)
                     End If
-                    _poissonDetails(_poissonCount).Action = 1
-                    _poissonDetails(_poissonCount).Varin = _eventCount
-                    _poissonDetails(_poissonCount).LogLike = _yMinimum
-                    _poissonDetails(_poissonCount).MX = _reducedModel.NumActiveXs
-                    _poissonDetails(_poissonCount).NumTerms = _bootstrapReps
-                    _sampleCount = _eventCount
+                    _stepwiseDetails(_logRowCount).Action = 1
+                    _stepwiseDetails(_logRowCount).Varin = _bestTerm
+                    _stepwiseDetails(_logRowCount).LogLike = _yMinimum
+                    _stepwiseDetails(_logRowCount).MX = _reducedModel.NumActiveXs
+                    _stepwiseDetails(_logRowCount).NumTerms = _stepIndex
+                    _sampleCount = _bestTerm
                     ' Commit the term so the next step builds on it.
-                    _analysis.Ss(_eventCount) = 1
+                    _analysis.Ss(_bestTerm) = 1
                     _currentModel = CType(_reducedModel.Clone(), Cox.CoxModelType)
                 End If
                 If _currentModel.NumActiveXs > 1 And _analysis.ModelCode = 2 Then
                     ' Repeats until a full pass makes no swap. Each swap strictly raises
                     ' _yMinimum, so the same set of terms cannot recur and the loop always ends.
                     Do
-                        _dfCount = 0
-                        For _tickCount = 1 To _analysis.DataSet.NumTerms
-                            If LogLinearModelHelpers.IsTermSplittable(_tickCount, _analysis.Hierarchy, _analysis.DataSet, _analysis.Ss) = 1 Then
-                                _dfResidual = 0
+                        _swapMade = 0
+                        For _removedTerm = 1 To _analysis.DataSet.NumTerms
+                            If LogLinearModelHelpers.IsTermSplittable(_removedTerm, _analysis.Hierarchy, _analysis.DataSet, _analysis.Ss) = 1 Then
+                                _replacementTerm = 0
                                 'temporarily remove term
-                                _analysis.Ss(_tickCount) = 0
-                                For _selectedIndex = 1 To _analysis.DataSet.NumTerms
+                                _analysis.Ss(_removedTerm) = 0
+                                For _addedTerm = 1 To _analysis.DataSet.NumTerms
                                     ' The removed term itself is excluded so a swap always changes
                                     ' the model.
-                                    If LogLinearModelHelpers.IsTermReadyToAdd(_selectedIndex, _analysis.Hierarchy, _analysis.DataSet, _analysis.Ss) = 1 And _selectedIndex <> _tickCount Then
+                                    If LogLinearModelHelpers.IsTermReadyToAdd(_addedTerm, _analysis.Hierarchy, _analysis.DataSet, _analysis.Ss) = 1 And _addedTerm <> _removedTerm Then
                                         'try the other term
-                                        _analysis.Ss(_selectedIndex) = 1
-                                        LogLinearModelHelpers.CollectDfVariables(_analysis.DataSet, _currentModel.XDNum, _analysis.Ss, _marginLeft)
-                                        _currentModel.NumActiveXs = _marginLeft
+                                        _analysis.Ss(_addedTerm) = 1
+                                        LogLinearModelHelpers.CollectDfVariables(_analysis.DataSet, _currentModel.XDNum, _analysis.Ss, _includedXCount)
+                                        _currentModel.NumActiveXs = _includedXCount
                                         CoxRegressionMethods.FitModel(_analysis, _currentModel, _records, _notesPanel)
                                         'test for yes
                                         If _yMinimum < _currentModel.LogLike Then
                                             'reset best
                                             _reducedModel = CType(_currentModel.Clone(), Cox.CoxModelType)
                                             _yMinimum = _currentModel.LogLike
-                                            _dfResidual = _selectedIndex
-                                            _dfCount = 1
+                                            _replacementTerm = _addedTerm
+                                            _swapMade = 1
                                             'load the best ss sum
-                                            _poissonSummaries(_bootstrapReps).LogLike = _currentModel.LogLike
-                                            _poissonSummaries(_bootstrapReps).NumTerms = _bootstrapReps
-                                            _poissonSummaries(_bootstrapReps).NumXs = _currentModel.NumActiveXs
-                                            _poissonCount = _poissonCount + 1
-                                            If _poissonCount > _symbolCode Then
-                                                _symbolCode = _symbolCode + 50
-                                                ReDim Preserve _poissonDetails(_symbolCode)
+                                            _stepwiseSummaries(_stepIndex).LogLike = _currentModel.LogLike
+                                            _stepwiseSummaries(_stepIndex).NumTerms = _stepIndex
+                                            _stepwiseSummaries(_stepIndex).NumXs = _currentModel.NumActiveXs
+                                            _logRowCount = _logRowCount + 1
+                                            If _logRowCount > _logCapacity Then
+                                                _logCapacity = _logCapacity + 50
+                                                ReDim Preserve _stepwiseDetails(_logCapacity)
                                             End If
-                                            _poissonDetails(_poissonCount).Action = 2
-                                            _poissonDetails(_poissonCount).Varin = _selectedIndex
-                                            _poissonDetails(_poissonCount).VarOut = _tickCount
-                                            _poissonDetails(_poissonCount).LogLike = _currentModel.LogLike
-                                            _poissonDetails(_poissonCount).MX = _currentModel.NumActiveXs
-                                            _poissonDetails(_poissonCount).NumTerms = _bootstrapReps
+                                            _stepwiseDetails(_logRowCount).Action = 2
+                                            _stepwiseDetails(_logRowCount).Varin = _addedTerm
+                                            _stepwiseDetails(_logRowCount).VarOut = _removedTerm
+                                            _stepwiseDetails(_logRowCount).LogLike = _currentModel.LogLike
+                                            _stepwiseDetails(_logRowCount).MX = _currentModel.NumActiveXs
+                                            _stepwiseDetails(_logRowCount).NumTerms = _stepIndex
                                             ' The swap is kept: the new term stays in Ss, the
                                             ' removed one stays out, and the pass moves on to the
                                             ' next term.
                                             Exit For
                                         End If
                                         'nothing better
-                                        _analysis.Ss(_selectedIndex) = 0
+                                        _analysis.Ss(_addedTerm) = 0
                                         ' Undo the trial and restore the best columns before the
                                         ' next candidate.
                                         _currentModel = CType(_reducedModel.Clone(), Cox.CoxModelType)
                                     End If
-                                Next _selectedIndex
-                                If _dfResidual = 0 Then
+                                Next _addedTerm
+                                If _replacementTerm = 0 Then
                                     'put it back
-                                    _analysis.Ss(_tickCount) = 1
+                                    _analysis.Ss(_removedTerm) = 1
                                 End If
                             End If
-                        Next _tickCount
-                    Loop While _dfCount = 1
+                        Next _removedTerm
+                    Loop While _swapMade = 1
                 End If
                 _currentModel.LLBest = _yMinimum
-            Next _bootstrapReps
+            Next _stepIndex
             ' Refits the best model so that its iterations and log-likelihood, not the last
             ' candidate's, are reported.
             _currentModel = CType(_reducedModel.Clone(), Cox.CoxModelType)

@@ -49,7 +49,7 @@ Partial Friend NotInheritable Class ReportBuilder23
    ' Survival is exp(-H). For example, H = 0.3 gives about 0.741.
    _scaleFactor = Math.Exp(-_scaleFactor)
    _rowValues(7) = ValueFormatter.FormatValue(_scaleFactor, _labels(7))
-   Call ReportPrinter.WriteRow(_rowValues(1), _blankValue, _rowValues(2), _blankValue, _rowValues(3), _blankValue, _rowValues(4), _blankValue, _rowValues(5), _blankValue, _rowValues(6), _blankValue, _rowValues(7), _blankValue, _header)
+   Call ReportPrinter.WriteRow(_rowValues(1), _numberFormat, _rowValues(2), _numberFormat, _rowValues(3), _numberFormat, _rowValues(4), _numberFormat, _rowValues(5), _numberFormat, _rowValues(6), _numberFormat, _rowValues(7), _numberFormat, _header)
    ' Resetting the count makes the next row start a new page with fresh headings.
    If ((_linesOnPage = ReportSettings.PageLayout.PageLimit) Or (_rowIndex = _analysis.RecordCount)) Then _linesOnPage = 0
   Next _rowIndex
@@ -104,7 +104,7 @@ Private Sub WriteDataRows()
      ' The last column is the complement of Alpha. For example, Alpha = 0.05 prints 0.95.
      _rowValues(5) = ValueFormatter.FormatValue(1 - _records(_rowIndex2).Alpha, _labels(5))
     End If
-    Call ReportPrinter.WriteRow(_rowValues(1), _blankValue, _rowValues(2), _blankValue, _rowValues(3), _blankValue, _rowValues(4), _blankValue, _rowValues(5), _blankValue, _header)
+    Call ReportPrinter.WriteRow(_rowValues(1), _numberFormat, _rowValues(2), _numberFormat, _rowValues(3), _numberFormat, _rowValues(4), _numberFormat, _rowValues(5), _numberFormat, _header)
     If (ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit Or _rowIndex2 = _analysis.RecordCount) Then _linesOnPage = 0
     _lengthLimit = _records(_rowIndex2).Row1
    End If

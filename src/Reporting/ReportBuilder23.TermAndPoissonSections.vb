@@ -75,10 +75,10 @@ Namespace Reporting
                     Case Is > _analysis.WordWrapLength
                         ReportPrinter.WriteCells(_rowValues(1), 0, _header)
                         ReportPrinter.WriteRow("", 0,
-                        _rowValues(2), 0, _rowValues(3), _blankValue, _rowValues(4), _blankValue, _rowValues(5), _blankValue, _rowValues(6), _blankValue, _header)
+                        _rowValues(2), 0, _rowValues(3), _numberFormat, _rowValues(4), _numberFormat, _rowValues(5), _numberFormat, _rowValues(6), _numberFormat, _header)
                     Case Else
                         ReportPrinter.WriteRow(_rowValues(1), 0,
-                        _rowValues(2), _blankValue, _rowValues(3), _blankValue, _rowValues(4), _blankValue, _rowValues(5), _blankValue, _rowValues(6), _blankValue, _header)
+                        _rowValues(2), _numberFormat, _rowValues(3), _numberFormat, _rowValues(4), _numberFormat, _rowValues(5), _numberFormat, _rowValues(6), _numberFormat, _header)
                 End Select
 
                 ' The page counter is reset only before a term row. Once the last term is printed,
@@ -93,14 +93,14 @@ Namespace Reporting
         End Sub
 
         Private Sub WritePoissonSection()
-            ReportSettings.PageLayout.OutputWidth = 7 + _poissonCount
+            ReportSettings.PageLayout.OutputWidth = 7 + _logRowCount
             _linesOnPage = 0
 
             'Setup columns
             ReportPrinter.AddSectionEntry(15, 15, _sectionCount, _sections)
             _header.FirstSectionTitle = 1
 
-            For _currentX = 1 To _poissonCount
+            For _currentX = 1 To _logRowCount
                 If _linesOnPage = 0 Then
                     _header.TitleRuler = _rulers(1)
                     ReportPrinter.WriteTitleBlock(_header)
@@ -124,47 +124,47 @@ Namespace Reporting
 
                 _rowValues(1) = _currentX
                 ' Step 1 always gets its own label, whatever its Action value. Details are read
-                ' from index 1 up to _poissonCount.
+                ' from index 1 up to _logRowCount.
                 If _currentX = 1 Then
                     _rowValues(2) = StringTable.GetString(570593)
-                ElseIf _poissonDetails(_currentX).Action = 1 Then
+                ElseIf _stepwiseDetails(_currentX).Action = 1 Then
                     _rowValues(2) = StringTable.GetString(521946)
                 Else
                     _rowValues(2) = StringTable.GetString(951267)
                 End If
-                _rowValues(3) = _poissonDetails(_currentX).NumTerms
-                _rowValues(4) = _poissonDetails(_currentX).MX
+                _rowValues(3) = _stepwiseDetails(_currentX).NumTerms
+                _rowValues(4) = _stepwiseDetails(_currentX).MX
 
-                _rowValues(5) = ValueFormatter.FormatValue(_poissonDetails(_currentX).LogLike, _labels(6))
+                _rowValues(5) = ValueFormatter.FormatValue(_stepwiseDetails(_currentX).LogLike, _labels(6))
 
                 ' The pseudo R-squared here uses the same formula and zero floor as the term
                 ' table.
-                If _analysis.NullLogLike < _poissonDetails(_currentX).LogLike Then
-                    _probability = 1 - System.Math.Exp((2 / (_analysis.DFError + _analysis.DFNoValue)) * (_analysis.NullLogLike - _poissonDetails(_currentX).LogLike))
+                If _analysis.NullLogLike < _stepwiseDetails(_currentX).LogLike Then
+                    _probability = 1 - System.Math.Exp((2 / (_analysis.DFError + _analysis.DFNoValue)) * (_analysis.NullLogLike - _stepwiseDetails(_currentX).LogLike))
                 Else : _probability = 0
                 End If
 
                 _rowValues(6) = ValueFormatter.FormatValue(_probability, _labels(13))
 
-                If _poissonDetails(_currentX).Varin > 0 Then
-                    _rowValues(7) = _analysis.Model.Terms(_poissonDetails(_currentX).Varin).NameCase
+                If _stepwiseDetails(_currentX).Varin > 0 Then
+                    _rowValues(7) = _analysis.Model.Terms(_stepwiseDetails(_currentX).Varin).NameCase
                 End If
 
                 ' Steps with Action 1 show only the entered variable. A removed variable is listed
                 ' only for other actions.
-                If _poissonDetails(_currentX).Action <> 1 Then
-                    If _poissonDetails(_currentX).VarOut > 0 Then
-                        _rowValues(8) = _analysis.Model.Terms(_poissonDetails(_currentX).VarOut).NameCase
+                If _stepwiseDetails(_currentX).Action <> 1 Then
+                    If _stepwiseDetails(_currentX).VarOut > 0 Then
+                        _rowValues(8) = _analysis.Model.Terms(_stepwiseDetails(_currentX).VarOut).NameCase
                     End If
                 End If
 
                 ReportPrinter.WriteRow(_rowValues(1), 0,
-                _rowValues(2), 0, _rowValues(3), _blankValue, _rowValues(4), _blankValue, _rowValues(5), 0, _rowValues(6), _blankValue,
+                _rowValues(2), 0, _rowValues(3), _numberFormat, _rowValues(4), _numberFormat, _rowValues(5), 0, _rowValues(6), _numberFormat,
                 _rowValues(7), 0, _rowValues(8), 0, _header)
 
                 ' The counter is also reset after the final step, so it ends at zero.
                 If _linesOnPage = ReportSettings.PageLayout.PageLimit _
-                Or _currentX = _poissonCount Then _linesOnPage = 0
+                Or _currentX = _logRowCount Then _linesOnPage = 0
             Next _currentX
 
             'Clean Tables

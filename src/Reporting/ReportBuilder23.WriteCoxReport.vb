@@ -69,22 +69,22 @@ Partial Friend NotInheritable Class ReportBuilder23
 			' With a zero standard error, columns 6 to 8 stay Nothing from the ReDim and print
 			' blank.
 			If _standardError > 0 Then
-				_residualVariance = _coxModel.B(_currentX) / _standardError
-				_logLikelihood = _residualVariance * _residualVariance
+				_zValue = _coxModel.B(_currentX) / _standardError
+				_logLikelihood = _zValue * _zValue
 				' This is z squared over (n - p + z squared). For example, z = 2, n = 100 and p =
 				' 3 give 4 / 101, about 0.040.
 				_probability = _logLikelihood / (_effectiveSize - _coxModel.NumActiveXs + _logLikelihood)
-				_survivalFraction = 1 - NormalDistribution.ChiSquareCdf((_residualVariance * _residualVariance), 1)
-				_rowValues(6) = ValueFormatter.FormatValue(_residualVariance, _labels(3))
-				_rowValues(7) = ValueFormatter.FormatValue(_survivalFraction, _labels(5))
+				_waldPValue = 1 - NormalDistribution.ChiSquareCdf((_zValue * _zValue), 1)
+				_rowValues(6) = ValueFormatter.FormatValue(_zValue, _labels(3))
+				_rowValues(7) = ValueFormatter.FormatValue(_waldPValue, _labels(5))
 				_rowValues(8) = ValueFormatter.FormatValue(_probability, _labels(13))
 			End If
 			' A long label gets its own line, and the numbers follow under an empty first column.
 			If Len(_rowValues(1)) > _analysis.MaxLabelLength Then
 				ReportPrinter.WriteCells(_rowValues(1), 0, _header)
-				ReportPrinter.WriteRow("", 0, _rowValues(2), _blankValue, _rowValues(3), _blankValue, _rowValues(4), _blankValue, _rowValues(5), _blankValue, _rowValues(6), _blankValue, _rowValues(7), _blankValue, _rowValues(8), _blankValue, _header)
+				ReportPrinter.WriteRow("", 0, _rowValues(2), _numberFormat, _rowValues(3), _numberFormat, _rowValues(4), _numberFormat, _rowValues(5), _numberFormat, _rowValues(6), _numberFormat, _rowValues(7), _numberFormat, _rowValues(8), _numberFormat, _header)
 			Else
-				ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _blankValue, _rowValues(3), _blankValue, _rowValues(4), _blankValue, _rowValues(5), _blankValue, _rowValues(6), _blankValue, _rowValues(7), _blankValue, _rowValues(8), _blankValue, _header)
+				ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _numberFormat, _rowValues(3), _numberFormat, _rowValues(4), _numberFormat, _rowValues(5), _numberFormat, _rowValues(6), _numberFormat, _rowValues(7), _numberFormat, _rowValues(8), _numberFormat, _header)
 			End If
 			' Resetting the counter makes the next row reprint the headings on a new page.
 			If _linesOnPage = ReportSettings.PageLayout.PageLimit Or _currentX = _coxModel.NumActiveXs Then _linesOnPage = 0

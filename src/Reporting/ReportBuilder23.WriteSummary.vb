@@ -56,10 +56,10 @@ Partial Friend NotInheritable Class ReportBuilder23
 		ReportPrinter.WriteCells(StringTable.GetString(959022), 0, _analysis.NumUniqueTimes, 0, StringTable.GetString(959063), 0, _analysis.NumActiveXs + _analysis.NumFixedX, 0, _header)
 		ReportPrinter.WriteCells(StringTable.GetString(959104), 0, _analysis.SumCensored, 0, StringTable.GetString(959127), 0, _coxModel.NumActiveXs, 0, _header)
 		ReportPrinter.WriteCells(StringTable.GetString(959166), 0, _analysis.SumFrequencies, 0, StringTable.GetString(809744), 0, _coxModel.Iterations, 0, _header)
-		' These rows pass _blankValue instead of 0 as the fourth cell's format argument.
-		ReportPrinter.WriteCells(StringTable.GetString(950035), 0, _analysis.FinalLogLikelihood, 0, StringTable.GetString(959193), 0, _analysis.MaxIterations, _blankValue, _header)
-		ReportPrinter.WriteCells(StringTable.GetString(959230), 0, _analysis.LogLikelihoodChange, 0, StringTable.GetString(950324), 0, _analysis.MaxRelativeChange, _blankValue, _header)
-		ReportPrinter.WriteCells(StringTable.GetString(959267), 0, _analysis.RelativeChange, 0, StringTable.GetString(950420), 0, _coxModel.Convergence, _blankValue, _header)
+		' These rows pass _numberFormat instead of 0 as the fourth cell's format argument.
+		ReportPrinter.WriteCells(StringTable.GetString(950035), 0, _analysis.FinalLogLikelihood, 0, StringTable.GetString(959193), 0, _analysis.MaxIterations, _numberFormat, _header)
+		ReportPrinter.WriteCells(StringTable.GetString(959230), 0, _analysis.LogLikelihoodChange, 0, StringTable.GetString(950324), 0, _analysis.MaxRelativeChange, _numberFormat, _header)
+		ReportPrinter.WriteCells(StringTable.GetString(959267), 0, _analysis.RelativeChange, 0, StringTable.GetString(950420), 0, _coxModel.Convergence, _numberFormat, _header)
 
 		' Reaching or passing MaxIterations selects the first status message; stopping below the
 		' cap selects the second.
@@ -68,7 +68,7 @@ Partial Friend NotInheritable Class ReportBuilder23
 		Else
 			_headerTitle = StringTable.GetString(950532)
 		End If
-		ReportPrinter.WriteCells(StringTable.GetString(959300), 0, ValueFormatter.FormatValue(_analysis.PrecisionValue, _labels(6)), _blankValue, StringTable.GetString(898532), 0, _headerTitle, 0, _header)
+		ReportPrinter.WriteCells(StringTable.GetString(959300), 0, ValueFormatter.FormatValue(_analysis.PrecisionValue, _labels(6)), _numberFormat, StringTable.GetString(898532), 0, _headerTitle, 0, _header)
 
 		' Codes 0 to 4 each print a fixed number in one cell; code 5 prints a label joined with
 		' ChiPower; any other code writes no ties row.

@@ -76,9 +76,9 @@ Partial Friend NotInheritable Class ReportBuilder23
             ' next line under an empty first cell.
             If Len(_rowValues(1)) > _analysis.MaxLabelLength Then
                 ReportPrinter.WriteCells(_rowValues(1), 0, _header)
-                ReportPrinter.WriteRow("", 0, _rowValues(2), 0, _rowValues(3), _blankValue, _rowValues(4), _blankValue, _rowValues(5), _blankValue, _rowValues(6), _blankValue, _header)
+                ReportPrinter.WriteRow("", 0, _rowValues(2), 0, _rowValues(3), _numberFormat, _rowValues(4), _numberFormat, _rowValues(5), _numberFormat, _rowValues(6), _numberFormat, _header)
             Else
-                ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _blankValue, _rowValues(3), _blankValue, _rowValues(4), _blankValue, _rowValues(5), _blankValue, _rowValues(6), _blankValue, _header)
+                ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _numberFormat, _rowValues(3), _numberFormat, _rowValues(4), _numberFormat, _rowValues(5), _numberFormat, _rowValues(6), _numberFormat, _header)
             End If
 
             ' Resetting the count makes the next pass rewrite the headings. It is skipped after

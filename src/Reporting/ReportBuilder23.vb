@@ -6,16 +6,16 @@ Partial Friend NotInheritable Class ReportBuilder23
     ''' Every field here starts at its type's default until assigned: zero for numeric fields,
     ''' Nothing for strings, arrays and object references.
     ''' </summary>
-    Private _meanSurvival As Double
+    Private _sheetValue As Double
     Private _lowerLimit As Double
     Private _stdError As Double
     Private _sampleCount As Integer
-    Private _eventCount As Integer
+    Private _bestTerm As Integer
     Private _analysis As Cox.RegressionProject
     Private _cellIndex As Integer
     Private _censorFlag As Integer
     Private _deviance As Double
-    Private _survivalFraction As Double
+    Private _waldPValue As Double
     Private _columnCount As Integer
     ''' <summary>
     ''' This array has no bounds, so it is Nothing until allocated with ReDim or assigned. Reading
@@ -27,13 +27,13 @@ Partial Friend NotInheritable Class ReportBuilder23
     Private _logLikelihood As Double
     Private _categoryKey As String
     Private _factorList() As Factors.FactorType
-    Private _blankValue As Integer
-    Private _levelCount As Integer
+    Private _numberFormat As Integer
+    Private _decimalsChoice As Integer
     Private _labels() As String
     Private _pointCount As Integer
     Private _seedValue As Integer
     Private _activeXCount As Double
-    Private _startYear As Integer
+    Private _dfIndex As Integer
     Private _endYear As Integer
     Private _expEstimate As Double
     Private _confidenceWidth As Double
@@ -52,18 +52,18 @@ Partial Friend NotInheritable Class ReportBuilder23
     Private _currentX As Integer
     Private _columnOffset As Integer
     Private _hasCensorData As Integer
-    Private _maxRow As Integer
-    Private _markerSize As Integer
+    Private _parseStatus As Integer
+    Private _blockSize As Integer
     Private _xAxisPlot As ReportTypes.ScatPlotInType
     Private _yAxisPlot As ReportTypes.ScatPlotInType
-    Private _tickCount As Integer
-    Private _poissonCount As Integer
-    Private _decimalPlaces As Integer
-    Private _fontSize As Integer
+    Private _removedTerm As Integer
+    Private _logRowCount As Integer
+    Private _factorVarIndex As Integer
+    Private _blockStart As Integer
     Private _colIndex As Integer
     Private _catIndex As Integer
-    Private _marginLeft As Integer
-    Private _marginTop As Integer
+    Private _includedXCount As Integer
+    Private _candidateDfCount As Integer
     Private _rowIndex2 As Integer
     Private _rowIndex As Integer
     Private _lineWidth As Integer
@@ -72,21 +72,21 @@ Partial Friend NotInheritable Class ReportBuilder23
     Private _linesOnPage As Integer
     Private _yMinimum As Double
     Private _lastIndex As Integer
-    Private _colorIndex As Integer
-    Private _symbolCode As Integer
-    Private _patternIndex As Integer
-    Private _titleText As String
-    Private _exportFormat As Integer
+    Private _maxVarNo As Integer
+    Private _logCapacity As Integer
+    Private _sheetRowCount As Integer
+    Private _modelEquation As String
+    Private _missingCount As Integer
     Private _coxModel As Cox.CoxModelType
     Private _fullModel As Cox.CoxModelType
     Private _reducedModel As Cox.CoxModelType
     Private _recordCount As Integer
-    Private _bootstrapReps As Integer
+    Private _stepIndex As Integer
     Private _randomSeed As Integer
-    Private _maxIterations As Integer
+    Private _labelCount As Integer
     Private _printDecimals As Integer
     Private _outputCount As Integer
-    Private _rowCount As Integer
+    Private _dataRowCount As Integer
     Private _sortOrder As Integer
     Private _rulerList() As ReportTypes.CellRecord
     Private _records() As Cox.CoxRegDataType
@@ -97,11 +97,11 @@ Partial Friend NotInheritable Class ReportBuilder23
     Private _rowValues() As Object
     Private _headerRow() As Object
     Private _headerValues() As Object
-    Private _selectedIndex As Integer
-    Private _poissonDetails() As PoissonModels.PoisSSDetType
+    Private _addedTerm As Integer
+    Private _stepwiseDetails() As PoissonModels.PoisSSDetType
     Private _iterationCount As Integer
     Private _pValue As Double
-    Private _poissonSummaries() As PoissonModels.PoisSSSumType
+    Private _stepwiseSummaries() As PoissonModels.PoisSSSumType
     Private _probability As Double
     Private _expectedCounts() As Double
     Private _lengthLimit As Integer
@@ -120,8 +120,8 @@ Partial Friend NotInheritable Class ReportBuilder23
     Private _footerText As String
     Private _pageOffset As Integer
     Private _groupSize As Integer
-    Private _dfCount As Integer
-    Private _dfResidual As Integer
+    Private _swapMade As Integer
+    Private _replacementTerm As Integer
     Private _bandwidth As Double
     Private _plotSettings As ReportTypes.AxisSettingsType
     Private _termIndex As Integer
@@ -135,13 +135,13 @@ Partial Friend NotInheritable Class ReportBuilder23
     Private _tableLabels() As String
     Private _outputNames() As String
     Private _chartData() As Object
-    Private _sortIndexes() As Integer
+    Private _varNumbers() As Integer
     Private _reportTitle As String
-    Private _annotationValues() As Object
+    Private _recordValues() As Object
     Private _extraFactors() As Factors.FactorType
     Private _summaryValues() As Object
     Private _fileComment As String
-    Private _residualVariance As Double
+    Private _zValue As Double
 
 
 End Class
