@@ -15,7 +15,7 @@ Partial Friend NotInheritable Class TestReport
         ValueTools.LoadLabels(procedureId, _labels)
 
         _threshold = MathHelper.ReadDouble(cells(8).Values(0))
-        _reportNote = ValueFormatter.GetFormat(cells(9).Values(0), 0)
+        _numberFormat = ValueFormatter.GetFormat(cells(9).Values(0), 0)
         _meanOne = ReadGroup(1)
         _meanTwo = ReadGroup(4)
         _ttestPrimary = ComputeTest(0)
@@ -24,16 +24,16 @@ Partial Friend NotInheritable Class TestReport
         ProcedureSteps.BeginReport(panel, _document, rulers)
         ProcedureSteps.WriteTitle(_labels(1), "", "", _document, rulers)
         ProcedureSteps.WriteHeading(New Object() {"", "N", "Mean", "Std Dev", "Std Err", "LCL", "UCL"}, _document)
-        HypothesisTests.WriteGroupRow("Group 1", _meanOne, _reportNote, _document)
-        HypothesisTests.WriteGroupRow("Group 2", _meanTwo, _reportNote, _document)
+        HypothesisTests.WriteGroupRow("Group 1", _meanOne, _numberFormat, _document)
+        HypothesisTests.WriteGroupRow("Group 2", _meanTwo, _numberFormat, _document)
         ReportPrinter.WriteBlankLine(_document)
-        ReportPrinter.WriteCells("H0 difference", 0, ValueFormatter.FormatValue(_ttestPrimary.Equal.HypoValue, _reportNote), 0, _document)
+        ReportPrinter.WriteCells("H0 difference", 0, ValueFormatter.FormatValue(_ttestPrimary.Equal.HypoValue, _numberFormat), 0, _document)
         ProcedureSteps.WriteHeading(New Object() {"Alternative", "Diff", "Std Err", "T", "DF", "Prob", "LCL", "UCL"}, _document)
         WriteTests("equal variances", _ttestPrimary.Equal, _ttestSecondary.Equal)
         WriteTests("unequal variances", _ttestPrimary.Unequal, _ttestSecondary.Unequal)
         ReportPrinter.WriteBlankLine(_document)
-        ReportPrinter.WriteCells("Variance ratio F", 0, ValueFormatter.FormatValue(_ttestPrimary.FRatio, _reportNote), 0,
-            "Prob", 0, ValueFormatter.FormatValue(_ttestPrimary.FProb, _reportNote), 0, _document)
+        ReportPrinter.WriteCells("Variance ratio F", 0, ValueFormatter.FormatValue(_ttestPrimary.FRatio, _numberFormat), 0,
+            "Prob", 0, ValueFormatter.FormatValue(_ttestPrimary.FProb, _numberFormat), 0, _document)
         ReportPrinter.WriteSectionBreaks(_document)
         ProcedureSteps.EndReport(panel, _document)
         Exit Sub
@@ -62,7 +62,7 @@ Failed:
         test.Unequal.HypoValue = test.Equal.HypoValue
         test.Equal.Alpha = _threshold
         test.Unequal.Alpha = _threshold
-        HypothesisTests.ComputeTTest2TwoMeans(_meanOne, _meanTwo, test, testType, _threshold, _lowerBound, _upperBound)
+        HypothesisTests.ComputeTTest2TwoMeans(_meanOne, _meanTwo, test, testType, _threshold, _firstSigma, _secondSigma)
         Return test
     End Function
 
@@ -74,7 +74,7 @@ Failed:
     End Sub
 
     Private Function Formatted(ByVal value As Double) As String
-        Return ValueFormatter.FormatValue(value, _reportNote)
+        Return ValueFormatter.FormatValue(value, _numberFormat)
     End Function
 
 End Class

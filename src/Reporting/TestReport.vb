@@ -7,7 +7,7 @@ Namespace Reporting
 		Private _reportFooter As String
 		Private _reportAuthor As String
 		Private _reportDate As String
-		Private _reportNote As String
+		Private _numberFormat As String
 		Private _rowCount As Integer
 		Private _columnCount As Integer
 		Private _pageIndex As Integer
@@ -59,8 +59,8 @@ Namespace Reporting
 		Private _tStatistic As Double
 		Private _confidenceLow As Double
 		Private _confidenceHigh As Double
-		Private _lowerBound As Double
-		Private _upperBound As Double
+		Private _firstSigma As Double
+		Private _secondSigma As Double
 		Private _effectSize As Double
 		Private _weight As Double
 		Private _variance As Double
