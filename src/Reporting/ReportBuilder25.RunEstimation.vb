@@ -50,7 +50,7 @@ Partial Friend NotInheritable Class ReportBuilder25
         _selectedSection = SpecParser.ReadFirstValue(1, _formats(1).ParagraphValues(0))
         _formatFixed = ValueFormatter.GetFormat(_formats(352).ParagraphValues(0), _showTotals)
         _formatNumeric = ValueFormatter.GetFormat(_formats(354).ParagraphValues(0), _showTotals)
-        _rulerName = ValueFormatter.GetFormat(_formats(437).ParagraphValues(0), _showTotals)
+        _betaFormat = ValueFormatter.GetFormat(_formats(437).ParagraphValues(0), _showTotals)
 
         _coefficient = CDbl(_formats(351).ParagraphValues(0))
         ' The stored value is a percentage. Example: 95 becomes 0.95, and criterion types 4 and 7
@@ -94,7 +94,7 @@ Partial Friend NotInheritable Class ReportBuilder25
                 _settings.CriterionShort = CStr(_settings.PercentValue * 100.0) & StringTable.GetString(1076978)
         End Select
 
-        Call RandomSource.SetSeed(_formats(381).ParagraphValues(0), _residual)
+        Call RandomSource.SetSeed(_formats(381).ParagraphValues(0), _randomSeed)
 
         ' Criterion types 1 to 4 take the cut value from format 410, and all other types take it
         ' from 411.
@@ -152,11 +152,11 @@ Partial Friend NotInheritable Class ReportBuilder25
         _fitEnabled = CInt(_formats(363).ParagraphValues(0))
         _tolerancePercent = MathHelper.ReadDouble(_formats(365).ParagraphValues(0))
 
-        _endIndex = SpecParser.ReadFirstValue(0, _formats(382).ParagraphValues(0))
-        _startIndex = SpecParser.ReadFirstValue(0, _formats(383).ParagraphValues(0))
-        _iterationLimit = SpecParser.ReadFirstValue(0, _formats(384).ParagraphValues(0))
+        _maxDeviationColumn = SpecParser.ReadFirstValue(0, _formats(382).ParagraphValues(0))
+        _minDeviationColumn = SpecParser.ReadFirstValue(0, _formats(383).ParagraphValues(0))
+        _ratioColumn = SpecParser.ReadFirstValue(0, _formats(384).ParagraphValues(0))
 
-        _passCount = _endIndex + _startIndex + _iterationLimit
+        _passCount = _maxDeviationColumn + _minDeviationColumn + _ratioColumn
 
         _fitOrder = 30
         ReDim _settings.Betas(_fitOrder + 1)
@@ -165,17 +165,17 @@ Partial Friend NotInheritable Class ReportBuilder25
         ' Each parameter group takes four consecutive format cells: group number at bucket-1,
         ' variable spec at bucket, type at bucket+1 and bound list at bucket+2. The loop covers 86
         ' groups, from 3 to 343.
-        For _bucketCount = 3 To 343 Step 4
-            _groupName = Trim(CStr(_formats(_bucketCount).ParagraphValues(0)))
+        For _formatIndex = 3 To 343 Step 4
+            _groupName = Trim(CStr(_formats(_formatIndex).ParagraphValues(0)))
             If Len(_groupName) > 0 Then
-                _groupCount = CInt(_formats(_bucketCount - 1).ParagraphValues(0))
-                _sampleCount = CInt(_formats(_bucketCount + 1).ParagraphValues(0))
+                _groupCount = CInt(_formats(_formatIndex - 1).ParagraphValues(0))
+                _sampleCount = CInt(_formats(_formatIndex + 1).ParagraphValues(0))
                 If _sampleCount = 1 Then
-                    Call SpecParser.BuildFactors(_formats(_bucketCount).ParagraphValues(0), 0, 0, _decimalPlaces, _factors)
+                    Call SpecParser.BuildFactors(_formats(_formatIndex).ParagraphValues(0), 0, 0, _factorCount, _factors)
                 Else
-                    Call CellWriter.ReadVariables(_formats(_bucketCount).ParagraphValues(0), 0, 0, _decimalPlaces, _factors)
+                    Call CellWriter.ReadVariables(_formats(_formatIndex).ParagraphValues(0), 0, 0, _factorCount, _factors)
                 End If
-                _seriesLabel = Trim(CStr(_formats(_bucketCount + 2).ParagraphValues(0)))
+                _seriesLabel = Trim(CStr(_formats(_formatIndex + 2).ParagraphValues(0)))
                 ' A keyword in place of a bound list selects the default list for this group's
                 ' type.
                 If UCase(_seriesLabel) = StringTable.GetString(1077028) Then
@@ -201,44 +201,44 @@ Partial Friend NotInheritable Class ReportBuilder25
                 ' Two keywords stand for a lower or upper bound of -1E9 or +1E9 instead of a
                 ' number.
                 If _headers(1) = StringTable.GetString(935489) Then
-                    _midScale = -1000000000.0
+                    _lowerBound = -1000000000.0
                 ElseIf _headers(1) = StringTable.GetString(2606) Then
-                    _midScale = 1000000000.0
+                    _lowerBound = 1000000000.0
                 Else
-                    _midScale = MathHelper.ParseDouble(_headers(1))
+                    _lowerBound = MathHelper.ParseDouble(_headers(1))
                 End If
                 If _headers(3) = StringTable.GetString(935489) Then
-                    _upperScale = -1000000000.0
+                    _upperBound = -1000000000.0
                 ElseIf _headers(3) = StringTable.GetString(2606) Then
-                    _upperScale = 1000000000.0
+                    _upperBound = 1000000000.0
                 Else
-                    _upperScale = MathHelper.ParseDouble(_headers(3))
+                    _upperBound = MathHelper.ParseDouble(_headers(3))
                 End If
 
-                _lowerScale = MathHelper.ParseDouble(_headers(2))
+                _startValue = MathHelper.ParseDouble(_headers(2))
 
                 ' If the lower bound exceeds the upper bound, the two are swapped rather than
                 ' rejected.
-                If _midScale > _upperScale Then
-                    Call MathHelper.SwapElements(_upperScale, _midScale)
+                If _lowerBound > _upperBound Then
+                    Call MathHelper.SwapElements(_upperBound, _lowerBound)
                 End If
                 ' A start value outside the bounds is reset to their midpoint. Example: bounds 0
                 ' and 10 with a start of 15 give 5.
-                If _lowerScale < _midScale Or _lowerScale > _upperScale Then
-                    _lowerScale = (_upperScale + _midScale) / 2.0
+                If _startValue < _lowerBound Or _startValue > _upperBound Then
+                    _startValue = (_upperBound + _lowerBound) / 2.0
                 End If
 
                 ' Capacity grows in steps of 20 until it is strictly greater than the entries
                 ' needed. Example: with 25 used and 10 new, it grows from 30 to 50, and the array
                 ' is resized to index 51.
-                If _dataLength + _decimalPlaces > _fitOrder Then
+                If _dataLength + _factorCount > _fitOrder Then
                     Do
                         _fitOrder = _fitOrder + 20
-                    Loop While _fitOrder <= _dataLength + _decimalPlaces
+                    Loop While _fitOrder <= _dataLength + _factorCount
                     ReDim Preserve _settings.Betas(_fitOrder + 1)
                 End If
 
-                For _rowIndex = 1 To _decimalPlaces
+                For _rowIndex = 1 To _factorCount
                     _dataLength = _dataLength + 1
                     With _settings.Betas(_dataLength)
                         .Group = _groupCount
@@ -246,12 +246,12 @@ Partial Friend NotInheritable Class ReportBuilder25
                         .BetaName = StringTable.GetString(2606) & CStr(_dataLength)
                         .XVar = CType(_factors(_rowIndex).Clone(), Factors.FactorType)
 
-                        ' The bounds come from _midScale and _upperScale, and the start value from
-                        ' _lowerScale. Beta and StartValue begin equal.
-                        .LowerBound = _midScale
-                        .Beta = _lowerScale
-                        .StartValue = _lowerScale
-                        .UpperBound = _upperScale
+                        ' The bounds come from _lowerBound and _upperBound, and the start value from
+                        ' _startValue. Beta and StartValue begin equal.
+                        .LowerBound = _lowerBound
+                        .Beta = _startValue
+                        .StartValue = _startValue
+                        .UpperBound = _upperBound
 
                         ' .Group indexes format 386 + Group and the arrays sized by MaxGroup
                         ' below, so it must lie between 0 and MaxGroup.
@@ -286,7 +286,7 @@ Partial Friend NotInheritable Class ReportBuilder25
         ' The variable in format 1 is appended after all parameter variables, so Betas(BetaCount)
         ' and row BetaCount of _matrix always hold the actual values that predictions are compared
         ' with.
-        Call CellWriter.ReadVariables(_formats(1).ParagraphValues(0), 0, 0, _decimalPlaces, _factors)
+        Call CellWriter.ReadVariables(_formats(1).ParagraphValues(0), 0, 0, _factorCount, _factors)
 
         _settings.BetaCount = _settings.BetaCount + 1
 
@@ -309,10 +309,10 @@ Partial Friend NotInheritable Class ReportBuilder25
                     Call CellWriter.PrepareFactor(.XVar)
                     _valueSettings(_fillIndex).InternalType = FENBEFEN.Enums._InternalType.TextOrNumeric
                 End If
-                _maxLines = CellWriter.CountObservations(.XVar.Var.VarNo, _lineCount)
+                _observationCount = CellWriter.CountObservations(.XVar.Var.VarNo, _lineCount)
 
-                If _maxLines > _settings.RowCount Then
-                    _settings.RowCount = _maxLines
+                If _observationCount > _settings.RowCount Then
+                    _settings.RowCount = _observationCount
                 End If
             End With
         Next
@@ -337,12 +337,12 @@ Partial Friend NotInheritable Class ReportBuilder25
                 Call ProgressReporter.DoEvents()
             End If
 
-            ' ReadRecord sets _pageHeight. Complete records (0) are kept. Records with only the
+            ' ReadRecord sets _missingCount. Complete records (0) are kept. Records with only the
             ' last variable missing (1) are also kept for prediction, but their row number is
             ' stored negated in RowList, and they add nothing to _scaleFactor.
             If FilterEngine.IsRowAllowed(_sectionIndex) Then
-                Call CellWriter.ReadRecord(_sectionIndex, _settings.BetaCount, _valueSettings, _valueCells, _pageHeight)
-                If _pageHeight = 0 Then
+                Call CellWriter.ReadRecord(_sectionIndex, _settings.BetaCount, _valueSettings, _valueCells, _missingCount)
+                If _missingCount = 0 Then
                     _linePosition = _linePosition + 1
                     _settings.RowList(_linePosition) = _sectionIndex
 
@@ -350,18 +350,18 @@ Partial Friend NotInheritable Class ReportBuilder25
                         With _settings.Betas(_fillIndex)
                             If .Type = 1 Then
                                 ' For type 1 variables, the matrix first holds the code index
-                                ' returned in _pageWidth. It is replaced by the CIS value further
+                                ' returned in _codeIndex. It is replaced by the CIS value further
                                 ' down, after PrepareCodes has run.
                                 Call LogLinearModelHelpers.AddUniqueObject(_valueCells(.XVar.Var.VarNo), _
-                                    .XVar.Var.DataType, .XVar.NumCs, .XVar.C, _pageWidth)
-                                _matrix(_fillIndex, _linePosition) = _pageWidth
+                                    .XVar.Var.DataType, .XVar.NumCs, .XVar.C, _codeIndex)
+                                _matrix(_fillIndex, _linePosition) = _codeIndex
                             Else
                                 _matrix(_fillIndex, _linePosition) = CDbl(_valueCells(.XVar.Var.VarNo))
                             End If
                         End With
                     Next
                     _scaleFactor += _matrix(_settings.BetaCount, _linePosition) * _matrix(_settings.BetaCount, _linePosition)
-                ElseIf _pageHeight = 1 And _valueSettings(_settings.BetaCount).IsMissing Then
+                ElseIf _missingCount = 1 And _valueSettings(_settings.BetaCount).IsMissing Then
                     _linePosition = _linePosition + 1
                     _settings.RowList(_linePosition) = -_sectionIndex
 
@@ -369,8 +369,8 @@ Partial Friend NotInheritable Class ReportBuilder25
                         With _settings.Betas(_fillIndex)
                             If .Type = 1 Then
                                 Call LogLinearModelHelpers.AddUniqueObject(_valueCells(.XVar.Var.VarNo), _
-                                    .XVar.Var.DataType, .XVar.NumCs, .XVar.C, _pageWidth)
-                                _matrix(_fillIndex, _linePosition) = _pageWidth
+                                    .XVar.Var.DataType, .XVar.NumCs, .XVar.C, _codeIndex)
+                                _matrix(_fillIndex, _linePosition) = _codeIndex
                             Else
                                 _matrix(_fillIndex, _linePosition) = CDbl(_valueCells(.XVar.Var.VarNo))
                             End If
@@ -420,8 +420,8 @@ Partial Friend NotInheritable Class ReportBuilder25
         For _fillIndex = 1 To _settings.BetaCount
             With _settings.Betas(_fillIndex)
                 If .Type = 1 Then
-                    For _columnWidth = 1 To _settings.RowCount
-                        _matrix(_fillIndex, _columnWidth) = .XVar.CIS(CInt(_matrix(_fillIndex, _columnWidth)))
+                    For _dataRow = 1 To _settings.RowCount
+                        _matrix(_fillIndex, _dataRow) = .XVar.CIS(CInt(_matrix(_fillIndex, _dataRow)))
                     Next
                 End If
             End With
@@ -513,21 +513,21 @@ Partial Friend NotInheritable Class ReportBuilder25
         Next
 
         _colCount = 0
-        For _columnWidth = 1 To _settings.RowCount
+        For _dataRow = 1 To _settings.RowCount
             ' -1.7E+308 marks a missing value. Rows where either the prediction or the actual
             ' value carries it are left out of the comparison.
-            If _expectedValues(_columnWidth) <> -1.7E+308 And _matrix(_settings.BetaCount, _columnWidth) <> -1.7E+308 Then
+            If _expectedValues(_dataRow) <> -1.7E+308 And _matrix(_settings.BetaCount, _dataRow) <> -1.7E+308 Then
                 _colCount = _colCount + 1
-                If _matrix(_settings.BetaCount, _columnWidth) <> 0.0 Then
+                If _matrix(_settings.BetaCount, _dataRow) <> 0.0 Then
                     ' This is the ratio of _observedValues to the actual value. Example: actual
                     ' 200 and _observedValues 180 give a ratio of 0.9, and Data(3) becomes 10.
                     ' When the actual value is 0, the ratio is set to 0, so Data(3) shows 100.
-                    _deviationPercent = _observedValues(_columnWidth) / _matrix(_settings.BetaCount, _columnWidth)
+                    _deviationPercent = _observedValues(_dataRow) / _matrix(_settings.BetaCount, _dataRow)
                 Else
                     _deviationPercent = 0.0
                 End If
-                _parameters(0).Data(_colCount) = _matrix(_settings.BetaCount, _columnWidth)
-                _parameters(1).Data(_colCount) = _observedValues(_columnWidth)
+                _parameters(0).Data(_colCount) = _matrix(_settings.BetaCount, _dataRow)
+                _parameters(1).Data(_colCount) = _observedValues(_dataRow)
                 _parameters(2).Data(_colCount) = _deviationPercent
                 _parameters(3).Data(_colCount) = Math.Abs(_deviationPercent - 1.0) * 100.0
             End If
@@ -601,7 +601,7 @@ Partial Friend NotInheritable Class ReportBuilder25
         _unitText = _authorName
 
         ' Each term's BetaName placeholder is replaced by its fitted Beta. The plain CStr form
-        ' goes here, and the form using _rulerName goes into _dateText below.
+        ' goes here, and the form using _betaFormat goes into _dateText below.
         For _fillIndex = 1 To _settings.TermCount
             With _settings.Terms(_fillIndex)
                 _labelText = StringTable.GetString(37189) & CStr(.Beta) & StringTable.GetString(36888)
@@ -664,7 +664,7 @@ Partial Friend NotInheritable Class ReportBuilder25
 
         For _fillIndex = 1 To _settings.TermCount
             With _settings.Terms(_fillIndex)
-                _labelCode = StringTable.GetString(37189) & ValueFormatter.FormatValue(.Beta, _rulerName) & StringTable.GetString(36888)
+                _labelCode = StringTable.GetString(37189) & ValueFormatter.FormatValue(.Beta, _betaFormat) & StringTable.GetString(36888)
                 _sourceName = StringTable.GetString(37189) & .BetaName & StringTable.GetString(36888)
                 _dateText = ValueFormatter.ResolveLabel(0, _dateText, _sourceName, _labelCode)
             End With

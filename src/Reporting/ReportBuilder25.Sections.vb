@@ -177,22 +177,22 @@ Partial Friend NotInheritable Class ReportBuilder25
             ParameterOptimizer.PredictionParts(1, _sectionIndex, _settings, _matrix, _maxDeviation, _minDeviation)
 
             ' A column index of zero or below means that column is not written.
-            If _startIndex > 0 Then
-                CellWriter.WriteNumber(_minDeviation, Math.Abs(_settings.RowList(_sectionIndex)), _startIndex)
+            If _minDeviationColumn > 0 Then
+                CellWriter.WriteNumber(_minDeviation, Math.Abs(_settings.RowList(_sectionIndex)), _minDeviationColumn)
             End If
 
-            If _endIndex > 0 Then
-                CellWriter.WriteNumber(_maxDeviation, Math.Abs(_settings.RowList(_sectionIndex)), _endIndex)
+            If _maxDeviationColumn > 0 Then
+                CellWriter.WriteNumber(_maxDeviation, Math.Abs(_settings.RowList(_sectionIndex)), _maxDeviationColumn)
             End If
 
-            If _iterationLimit > 0 Then
+            If _ratioColumn > 0 Then
                 ' Either limit equal to -1.7E+308 leaves the ratio cell blank instead of dividing
                 ' by it.
                 If (_minDeviation = -1.7E+308) Or (_maxDeviation = -1.7E+308) Or (_minDeviation + _maxDeviation = 0) Then
-                    CellWriter.WriteText("", Math.Abs(_settings.RowList(_sectionIndex)), _iterationLimit)
+                    CellWriter.WriteText("", Math.Abs(_settings.RowList(_sectionIndex)), _ratioColumn)
                 Else
                     ' Ratio is upper over the sum, e.g. lower 2 and upper 6 give 6 / 8 = 0.75.
-                    CellWriter.WriteNumber(_maxDeviation / (_minDeviation + _maxDeviation), Math.Abs(_settings.RowList(_sectionIndex)), _iterationLimit)
+                    CellWriter.WriteNumber(_maxDeviation / (_minDeviation + _maxDeviation), Math.Abs(_settings.RowList(_sectionIndex)), _ratioColumn)
                 End If
             End If
 

@@ -41,7 +41,7 @@ Partial Friend NotInheritable Class ReportBuilder25
         End If
 
         ' The residual is always shown as a magnitude, without its sign.
-        Call ReportPrinter.WriteCells(StringTable.GetString(681039), 0, Math.Abs(_residual), 0, _cell)
+        Call ReportPrinter.WriteCells(StringTable.GetString(681039), 0, Math.Abs(_randomSeed), 0, _cell)
         Call ReportPrinter.WriteBlankLine(_cell)
 
         ' Subtraction binds tighter than &, so SumCount - 1 is computed before joining. With

@@ -34,31 +34,31 @@ Partial Friend NotInheritable Class ReportBuilder25
    Dim _commentText As String
    Dim _headerText As String
    Dim _footerText As String
-   Dim _columnWidth As Int32
-   Dim _pageWidth As Int32
-   Dim _pageHeight As Int32
+   Dim _dataRow As Int32
+   Dim _codeIndex As Int32
+   Dim _missingCount As Int32
    Dim _scaleFactor As Double
    Dim _linePosition As Int32
-   Dim _maxLines As Int32
+   Dim _observationCount As Int32
    Dim _lineCount As Int32
    Dim _rowIndex As Int32
-   Dim _lowerScale As Double
-   Dim _upperScale As Double
-   Dim _midScale As Double
+   Dim _startValue As Double
+   Dim _upperBound As Double
+   Dim _lowerBound As Double
    Dim _pointCount As Int32
    Dim _seriesCount As Int32
    Dim _seriesLabel As String
-   Dim _decimalPlaces As Int32
+   Dim _factorCount As Int32
    Dim _sampleCount As Int32
    Dim _groupCount As Int32
    Dim _groupName As String
-   Dim _bucketCount As Int32
+   Dim _formatIndex As Int32
    Dim _dataLength As Int32
    Dim _fitOrder As Int32
    Dim _passCount As Int32
-   Dim _iterationLimit As Int32
-   Dim _startIndex As Int32
-   Dim _endIndex As Int32
+   Dim _ratioColumn As Int32
+   Dim _minDeviationColumn As Int32
+   Dim _maxDeviationColumn As Int32
    Dim _tolerancePercent As Double
    Dim _fitEnabled As Int32
    Dim _linearEnabled As Int32
@@ -71,7 +71,7 @@ Partial Friend NotInheritable Class ReportBuilder25
    Dim _cellCount As Int32
    Dim _resultCount As Int32
    Dim _outputPath As String
-   Dim _residual As Int32
+   Dim _randomSeed As Int32
    Dim _coefficient As Double
    Dim _formatNumeric As String
    Dim _formatFixed As String
@@ -102,7 +102,7 @@ Partial Friend NotInheritable Class ReportBuilder25
    ''' existing values while changing the row count needs a new array and a copy.
    ''' </summary>
    Dim _matrix(,) As Double
-   Dim _rulerName As String
+   Dim _betaFormat As String
    Dim _expectedValues() As Double
    Dim _sectionNames() As String
    Dim _rulers() As ReportTypes.RulerType
