@@ -25,15 +25,15 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
 		Dim F2 As Double
 		Dim F3 As Double
 
-		_originValue.VarNo = _highlightIndices(1)
-		_originValue.InternalType = _InternalType.Text
-		_minValue.VarNo = _columnWidths(1)
-		_stepValue.VarNo = _rowHeights(1)
-		_minValue.InternalType = _InternalType.Numeric
-		_stepValue.InternalType = _InternalType.Numeric
+		_subjectValue.VarNo = _highlightIndices(1)
+		_subjectValue.InternalType = _InternalType.Text
+		_xValue.VarNo = _xVarNumbers(1)
+		_yValue.VarNo = _yVarNumbers(1)
+		_xValue.InternalType = _InternalType.Numeric
+		_yValue.InternalType = _InternalType.Numeric
 
-		_analysis.VarName1 = CellWriter.GetVariableName(_variableLabels, 0, 0, _columnWidths(1))
-		_analysis.VarName2 = CellWriter.GetVariableName(_variableLabels, 0, 0, _rowHeights(1))
+		_analysis.VarName1 = CellWriter.GetVariableName(_variableLabels, 0, 0, _xVarNumbers(1))
+		_analysis.VarName2 = CellWriter.GetVariableName(_variableLabels, 0, 0, _yVarNumbers(1))
 
 		' Each row adds at most one new subject, so the name index never exceeds NumRows. The list
 		' starts empty on each call, so NumSubjects must be zero on entry for the indices to
@@ -53,19 +53,19 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
 			If FilterEngine.IsRowAllowed(_selectedIndex) Then
 
 				'Set Variable Row Positions
-				_minValue.Row = _selectedIndex
-				_stepValue.Row = _selectedIndex
-				_originValue.Row = _selectedIndex
-				_pendingValue = CellWriter.GetValue(_minValue)
-				_lastSelection = CellWriter.GetValue(_stepValue)
+				_xValue.Row = _selectedIndex
+				_yValue.Row = _selectedIndex
+				_subjectValue.Row = _selectedIndex
+				_pendingValue = CellWriter.GetValue(_xValue)
+				_lastSelection = CellWriter.GetValue(_yValue)
 
-				SubjectName = NewLateBinding.LateGet(Nothing, GetType(Strings), StringTable.GetString(488537), New Object() {CellWriter.GetValue(_originValue)}, Nothing, Nothing, Nothing)
+				SubjectName = NewLateBinding.LateGet(Nothing, GetType(Strings), StringTable.GetString(488537), New Object() {CellWriter.GetValue(_subjectValue)}, Nothing, Nothing, Nothing)
 				'Reset SubjectNumber to zero
 				SubjectNo = 0
 
 				' A row is used only when all three cells are present. This keeps X, Y and Diff
 				' paired, so X.mi, Y.mi and D.mi stay equal.
-				If Not _minValue.IsMissing And Not _stepValue.IsMissing And Not _originValue.IsMissing Then
+				If Not _xValue.IsMissing And Not _yValue.IsMissing And Not _subjectValue.IsMissing Then
 					'Find Subject Number
 					If _analysis.NumSubjects = 0 Then
 						_analysis.NumSubjects = 1

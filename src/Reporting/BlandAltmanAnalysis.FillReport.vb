@@ -3,7 +3,7 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
         ''' <summary>
         ''' Writes the report in a fixed order: first plot group, variables, precision table, bias,
         ''' limits of agreement, then second plot group. Each part after the variables block is
-        ''' gated by _marginTop, _marginLeft or LoaCiType, and the two plot groups are gated by
+        ''' gated by _showPrecision, _showBias or LoaCiType, and the two plot groups are gated by
         ''' their plot counts.
         ''' </summary>
         Private Sub FillReport()
@@ -26,7 +26,7 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
             Call ReportPrinter.WritePictureSection(_analysis.NumPlots1, StringTable.GetString(62899), 2, 79, 1, _analysis.WmfName1, _rulerCount, _legends, _rulers, _sections, _heMode)
         End If
         'Coding for Bias or either Quality or LAPD
-        If (_marginTop Or _marginLeft) Then
+        If (_showPrecision Or _showBias) Then
             Call ApplyTitleLayout(9) 'Initialize the output space
 
             'Show the options prior to the output
@@ -49,8 +49,8 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
             Call ReportPrinter.WriteSectionBreaks(_heMode)
         End If
         ' The precision and repeatability table, with the correlation line, depends only on
-        ' _marginTop.
-        If ((_marginTop)) Then
+        ' _showPrecision.
+        If ((_showPrecision)) Then
             Call ApplyTitleLayout(9) 'Initialize the output space
 
             'Show the options prior to the output
@@ -78,9 +78,9 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
             _rawCells(1) = StringTable.GetString(28070)
             _rawCells(2) = ValueFormatter.FormatValue(_analysis.X.Count, StringTable.GetString(5586))
             _rawCells(3) = ValueFormatter.FormatValue(_analysis.X.Nobs, StringTable.GetString(5586))
-            _rawCells(4) = ValueFormatter.FormatValue(_analysis.X.MeanOfMeans, _title)
-            _rawCells(7) = ValueFormatter.FormatValue(_analysis.X.MSSR, _yAxisLabel)
-            _rawCells(6) = ValueFormatter.FormatValue(_analysis.X.MSSIa, _yAxisLabel)
+            _rawCells(4) = ValueFormatter.FormatValue(_analysis.X.MeanOfMeans, _locationFormat)
+            _rawCells(7) = ValueFormatter.FormatValue(_analysis.X.MSSR, _spreadFormat)
+            _rawCells(6) = ValueFormatter.FormatValue(_analysis.X.MSSIa, _spreadFormat)
             Call ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(6), 0, _rawCells(7), 0, _heMode)
 
             'Put together the table for the lower level expressions for the variables
@@ -88,9 +88,9 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
             _rawCells(1) = StringTable.GetString(20296)
             _rawCells(2) = ValueFormatter.FormatValue(_analysis.Y.Count, StringTable.GetString(5586))
             _rawCells(3) = ValueFormatter.FormatValue(_analysis.Y.Nobs, StringTable.GetString(5586))
-            _rawCells(4) = ValueFormatter.FormatValue(_analysis.Y.MeanOfMeans, _title)
-            _rawCells(7) = ValueFormatter.FormatValue(_analysis.Y.MSSR, _yAxisLabel)
-            _rawCells(6) = ValueFormatter.FormatValue(_analysis.Y.MSSIa, _yAxisLabel)
+            _rawCells(4) = ValueFormatter.FormatValue(_analysis.Y.MeanOfMeans, _locationFormat)
+            _rawCells(7) = ValueFormatter.FormatValue(_analysis.Y.MSSR, _spreadFormat)
+            _rawCells(6) = ValueFormatter.FormatValue(_analysis.Y.MSSIa, _spreadFormat)
             Call ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(6), 0, _rawCells(7), 0, _heMode)
 
             'Put together the table for the lower level expressions for the variables
@@ -100,8 +100,8 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
             ' The observation count for the difference row is the sum of the X and Y observation
             ' counts, not a count taken from D.
             _rawCells(3) = ValueFormatter.FormatValue(_analysis.X.Nobs + _analysis.Y.Nobs, StringTable.GetString(5586))
-            _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.MeanOfMeans, _title)
-            _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.MSSIa, _yAxisLabel)
+            _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.MeanOfMeans, _locationFormat)
+            _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.MSSIa, _spreadFormat)
             ' The difference row has no MSSR value, so only five cells are passed and the last
             ' header column stays blank for this row.
             Call ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(6), 0, _heMode)
@@ -110,7 +110,7 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
             Call ReportPrinter.WriteBlankLine(_heMode)
             Call ReportPrinter.WriteBlankLine(_heMode)
         End If
-        If (_marginLeft) Then
+        If (_showBias) Then
                 Call ApplyTitleLayout(8) 'Initialize the output space
 
                 ' _pageIndex is set to the same value before each of the three sections that pass
@@ -149,10 +149,10 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
                 ReDim _rawCells(6)
                 _rawCells(1) = StringTable.GetString(8916)
                 _rawCells(2) = ValueFormatter.FormatValue(_analysis.NumSubjects, StringTable.GetString(5586))
-                _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.BC.Value, _title)
-                _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.BC.SD, _yAxisLabel)
-                _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.BC.LCL, _title)
-                _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.BC.UCL, _title)
+                _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.BC.Value, _locationFormat)
+                _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.BC.SD, _spreadFormat)
+                _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.BC.LCL, _locationFormat)
+                _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.BC.UCL, _locationFormat)
                 Call ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
                 Call ReportPrinter.WriteBlankLine(_heMode)
         End If
@@ -161,7 +161,7 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
             Call ReportPrinter.WriteBlankLine(_heMode)
             ' Only LoaCiType 0 and 1 produce a limits-of-agreement table. Any other value skips
             ' this part, and the bias table still prints.
-            If _marginLeft And _analysis.LoaCiType = 0 Then
+            If _showBias And _analysis.LoaCiType = 0 Then
                 Call ApplyTitleLayout(8) 'Initialize the output space
 
                 _pageIndex = 63
@@ -195,23 +195,23 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
                 _rawCells(2) = ValueFormatter.FormatValue(_analysis.D.Count, StringTable.GetString(5586))
                 ' For LoaCiType 0, the confidence limits come from D.B (L6/U6 for the lower limit,
                 ' L7/U7 for the upper), and n is D.Count.
-                _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.Value, _title)
-                _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.SD, _yAxisLabel)
-                _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.B.L6, _title)
-                _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.B.U6, _title)
+                _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.Value, _locationFormat)
+                _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.SD, _spreadFormat)
+                _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.B.L6, _locationFormat)
+                _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.B.U6, _locationFormat)
                 Call ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
                 ReDim _rawCells(6)
                 _rawCells(1) = StringTable.GetString(84133)
                 _rawCells(2) = ValueFormatter.FormatValue(_analysis.D.Count, StringTable.GetString(5586))
-                _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.Value, _title)
-                _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.SD, _yAxisLabel)
-                _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.B.L7, _title)
-                _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.B.U7, _title)
+                _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.Value, _locationFormat)
+                _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.SD, _spreadFormat)
+                _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.B.L7, _locationFormat)
+                _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.B.U7, _locationFormat)
                 Call ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
                 Call ReportPrinter.WriteBlankLine(_heMode)
                 Call ReportPrinter.WriteBlankLine(_heMode)
             End If
-            If _marginLeft And _analysis.LoaCiType = 1 Then
+            If _showBias And _analysis.LoaCiType = 1 Then
                 Call ApplyTitleLayout(8) 'Initialize the output space
 
                 _pageIndex = 63
@@ -242,18 +242,18 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
                 ' For LoaCiType 1, n is NumSubjects instead of D.Count, and the confidence limits
                 ' come from LoA_Lower and LoA_Upper themselves.
                 _rawCells(2) = ValueFormatter.FormatValue(_analysis.NumSubjects, StringTable.GetString(5586))
-                _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.Value, _title)
-                _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.SD, _yAxisLabel)
-                _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.LCL, _title)
-                _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.UCL, _title)
+                _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.Value, _locationFormat)
+                _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.SD, _spreadFormat)
+                _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.LCL, _locationFormat)
+                _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.UCL, _locationFormat)
                 Call ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
                 ReDim _rawCells(6)
                 _rawCells(1) = StringTable.GetString(84133)
                 _rawCells(2) = ValueFormatter.FormatValue(_analysis.NumSubjects, StringTable.GetString(5586))
-                _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.Value, _title)
-                _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.SD, _yAxisLabel)
-                _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.LCL, _title)
-                _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.UCL, _title)
+                _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.Value, _locationFormat)
+                _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.SD, _spreadFormat)
+                _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.LCL, _locationFormat)
+                _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.UCL, _locationFormat)
                 Call ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
                 Call ReportPrinter.WriteBlankLine(_heMode)
                 Call ReportPrinter.WriteBlankLine(_heMode)

@@ -21,22 +21,22 @@ Namespace Reporting
             '
             ReDim _valueRanges(_analysis.NumVars1)
             For i = 1 To _analysis.NumVars1
-                _valueRanges(i).VarNo = _columnWidths(i)
+                _valueRanges(i).VarNo = _xVarNumbers(i)
                 _valueRanges(i).InternalType = FENBEFEN.Enums._InternalType.Numeric
                 ' The largest column number sets the size of VXArray, so ReadRecord can index it
                 ' by VarNo.
-                If _columnWidths(i) > ValNoX Then ValNoX = _columnWidths(i)
+                If _xVarNumbers(i) > ValNoX Then ValNoX = _xVarNumbers(i)
             Next i
-            _analysis.VarName1 = ValueFormatter.VarName(_analysis.NumVars1, _columnWidths)
+            _analysis.VarName1 = ValueFormatter.VarName(_analysis.NumVars1, _xVarNumbers)
             '
             ReDim _defaultRanges(_analysis.NumVars2)
             ValNoY = 0
             For i = 1 To _analysis.NumVars2
-                _defaultRanges(i).VarNo = _rowHeights(i)
+                _defaultRanges(i).VarNo = _yVarNumbers(i)
                 _defaultRanges(i).InternalType = FENBEFEN.Enums._InternalType.Numeric
-                If _rowHeights(i) > ValNoY Then ValNoY = _rowHeights(i)
+                If _yVarNumbers(i) > ValNoY Then ValNoY = _yVarNumbers(i)
             Next i
-            _analysis.VarName2 = ValueFormatter.VarName(_analysis.NumVars2, _rowHeights)
+            _analysis.VarName2 = ValueFormatter.VarName(_analysis.NumVars2, _yVarNumbers)
             '
             _analysis.D.Count = 0 : _analysis.D.MeanOfMeans = 0 : _analysis.D.Mh = 0 : _analysis.D.Nobs = 0 : _analysis.D.SSR = 0 : _analysis.X.Count = 0 : _analysis.X.MeanOfMeans = 0
             _analysis.X.Mh = 0 : _analysis.X.Nobs = 0 : _analysis.X.SSR = 0 : _analysis.Y.Count = 0 : _analysis.Y.MeanOfMeans = 0 : _analysis.Y.Mh = 0 : _analysis.Y.Nobs = 0 : _analysis.Y.SSR = 0

@@ -30,7 +30,7 @@ Namespace Reporting
 
             ' Descriptive statistics table. It has one row per method plus one for the
             ' differences, eight cells per row.
-            If _marginTop <> 0 Then
+            If _showPrecision <> 0 Then
                 ApplyTitleLayout(9)
 
                 ReportPrinter.ApplyFormatting(_heMode, 1, 1)
@@ -64,24 +64,24 @@ Namespace Reporting
                 _rawCells(2) = ValueFormatter.FormatValue(_analysis.NumSubjects, StringTable.GetString(5586))
                 _rawCells(3) = ValueFormatter.FormatValue(_analysis.X.GrandCount, StringTable.GetString(5586))
                 ' Throughout this method, location values (means, limits, confidence limits) are
-                ' formatted with _title. Spread values (mean squares, variances, SDs) are
-                ' formatted with _yAxisLabel.
-                _rawCells(4) = ValueFormatter.FormatValue(_analysis.X.MeanOfMeans, _title)
-                _rawCells(5) = ValueFormatter.FormatValue(_analysis.X.MSSI, _yAxisLabel)
-                _rawCells(6) = ValueFormatter.FormatValue(_analysis.X.MSSR, _yAxisLabel)
-                _rawCells(7) = ValueFormatter.FormatValue(_analysis.X.Sigma2_dIa, _yAxisLabel)
-                _rawCells(8) = ValueFormatter.FormatValue(_analysis.X.Sigma2_da, _yAxisLabel)
+                ' formatted with _locationFormat. Spread values (mean squares, variances, SDs) are
+                ' formatted with _spreadFormat.
+                _rawCells(4) = ValueFormatter.FormatValue(_analysis.X.MeanOfMeans, _locationFormat)
+                _rawCells(5) = ValueFormatter.FormatValue(_analysis.X.MSSI, _spreadFormat)
+                _rawCells(6) = ValueFormatter.FormatValue(_analysis.X.MSSR, _spreadFormat)
+                _rawCells(7) = ValueFormatter.FormatValue(_analysis.X.Sigma2_dIa, _spreadFormat)
+                _rawCells(8) = ValueFormatter.FormatValue(_analysis.X.Sigma2_da, _spreadFormat)
                 ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _rawCells(7), 0, _rawCells(8), 0, _heMode)
 
                 ReDim _rawCells(8) 'Clear the row
                 _rawCells(1) = _analysis.VarName2
                 _rawCells(2) = ValueFormatter.FormatValue(_analysis.NumSubjects, StringTable.GetString(5586))
                 _rawCells(3) = ValueFormatter.FormatValue(_analysis.Y.GrandCount, StringTable.GetString(5586))
-                _rawCells(4) = ValueFormatter.FormatValue(_analysis.Y.MeanOfMeans, _title)
-                _rawCells(5) = ValueFormatter.FormatValue(_analysis.Y.MSSI, _yAxisLabel)
-                _rawCells(6) = ValueFormatter.FormatValue(_analysis.Y.MSSR, _yAxisLabel)
-                _rawCells(7) = ValueFormatter.FormatValue(_analysis.Y.Sigma2_dIa, _yAxisLabel)
-                _rawCells(8) = ValueFormatter.FormatValue(_analysis.Y.Sigma2_da, _yAxisLabel)
+                _rawCells(4) = ValueFormatter.FormatValue(_analysis.Y.MeanOfMeans, _locationFormat)
+                _rawCells(5) = ValueFormatter.FormatValue(_analysis.Y.MSSI, _spreadFormat)
+                _rawCells(6) = ValueFormatter.FormatValue(_analysis.Y.MSSR, _spreadFormat)
+                _rawCells(7) = ValueFormatter.FormatValue(_analysis.Y.Sigma2_dIa, _spreadFormat)
+                _rawCells(8) = ValueFormatter.FormatValue(_analysis.Y.Sigma2_da, _spreadFormat)
                 ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _rawCells(7), 0, _rawCells(8), 0, _heMode)
 
                 ReDim _rawCells(8) 'Clear the row
@@ -90,11 +90,11 @@ Namespace Reporting
                 _rawCells(1) = StringTable.GetString(808044)
                 _rawCells(2) = ValueFormatter.FormatValue(_analysis.NumSubjects, StringTable.GetString(5586))
                 _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.GrandCount, StringTable.GetString(5586))
-                _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.MeanOfMeans, _title)
-                _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.MSSI, _yAxisLabel)
-                _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.MSSR, _yAxisLabel)
-                _rawCells(7) = ValueFormatter.FormatValue(_analysis.D.Sigma2_dIa, _yAxisLabel)
-                _rawCells(8) = ValueFormatter.FormatValue(_analysis.D.Sigma2_da, _yAxisLabel)
+                _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.MeanOfMeans, _locationFormat)
+                _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.MSSI, _spreadFormat)
+                _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.MSSR, _spreadFormat)
+                _rawCells(7) = ValueFormatter.FormatValue(_analysis.D.Sigma2_dIa, _spreadFormat)
+                _rawCells(8) = ValueFormatter.FormatValue(_analysis.D.Sigma2_da, _spreadFormat)
                 ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _rawCells(7), 0, _rawCells(8), 0, _heMode)
 
                 ReportPrinter.WriteBlankLine(_heMode)
@@ -107,9 +107,9 @@ Namespace Reporting
                 ReportPrinter.WriteBlankLine(_heMode)
             End If
 
-            ' Mean-difference table. It is gated only on _marginLeft and is written whatever
+            ' Mean-difference table. It is gated only on _showBias and is written whatever
             ' LoaCiType is.
-            If _marginLeft <> 0 Then
+            If _showBias <> 0 Then
                 ApplyTitleLayout(8)
 
                 ' Every later section sets _pageIndex to this same value before passing it to
@@ -160,10 +160,10 @@ Namespace Reporting
 
                     _rawCells(1) = StringTable.GetString(915360)
                     _rawCells(2) = ValueFormatter.FormatValue(_analysis.NumSubjects, StringTable.GetString(5586))
-                    _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.BC.Value, _title)
-                    _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.BC.SD, _yAxisLabel)
-                    _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.BC.LCL, _title)
-                    _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.BC.UCL, _title)
+                    _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.BC.Value, _locationFormat)
+                    _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.BC.SD, _spreadFormat)
+                    _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.BC.LCL, _locationFormat)
+                    _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.BC.UCL, _locationFormat)
                     ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
 
                     ReportPrinter.WriteBlankLine(_heMode)
@@ -174,10 +174,10 @@ Namespace Reporting
 
                     _rawCells(1) = StringTable.GetString(915421)
                     _rawCells(2) = ValueFormatter.FormatValue(_analysis.NumSubjects, StringTable.GetString(5586))
-                    _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.BCa.Value, _title)
-                    _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.BCa.SD, _yAxisLabel)
-                    _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.BCa.LCL, _title)
-                    _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.BCa.UCL, _title)
+                    _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.BCa.Value, _locationFormat)
+                    _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.BCa.SD, _spreadFormat)
+                    _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.BCa.LCL, _locationFormat)
+                    _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.BCa.UCL, _locationFormat)
                     ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
 
                     ReportPrinter.WriteBlankLine(_heMode)
@@ -186,11 +186,11 @@ Namespace Reporting
                 ReportPrinter.WriteBlankLine(_heMode)
             End If
 
-            ' Comparison binds tighter than And, so this is _marginLeft And (LoaCiType = 0). True
-            ' converts to -1 (all bits set), so the bitwise And leaves _marginLeft unchanged when
-            ' LoaCiType is 0 and gives 0 otherwise. The block runs only when _marginLeft is
+            ' Comparison binds tighter than And, so this is _showBias And (LoaCiType = 0). True
+            ' converts to -1 (all bits set), so the bitwise And leaves _showBias unchanged when
+            ' LoaCiType is 0 and gives 0 otherwise. The block runs only when _showBias is
             ' nonzero and LoaCiType is 0.
-            If 0 <> (_marginLeft And _analysis.LoaCiType = 0) Then
+            If 0 <> (_showBias And _analysis.LoaCiType = 0) Then
                 ApplyTitleLayout(8)
 
                 _pageIndex = 63
@@ -232,19 +232,19 @@ Namespace Reporting
                     ' With LoaCiType 0 the limits come from LoA_Lower and LoA_Upper, but their
                     ' confidence limits come from B.L6/B.U6 for the lower limit and B.L7/B.U7 for
                     ' the upper.
-                    _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.Value, _title)
-                    _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.SD, _yAxisLabel)
-                    _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.B.L6, _title)
-                    _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.B.U6, _title)
+                    _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.Value, _locationFormat)
+                    _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.SD, _spreadFormat)
+                    _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.B.L6, _locationFormat)
+                    _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.B.U6, _locationFormat)
                     ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
 
                     ReDim _rawCells(6) 'Clear the row
                     _rawCells(1) = StringTable.GetString(913860)
                     _rawCells(2) = ValueFormatter.FormatValue(_analysis.NumSubjects, StringTable.GetString(5586))
-                    _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.Value, _title)
-                    _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.SD, _yAxisLabel)
-                    _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.B.L7, _title)
-                    _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.B.U7, _title)
+                    _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.Value, _locationFormat)
+                    _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.SD, _spreadFormat)
+                    _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.B.L7, _locationFormat)
+                    _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.B.U7, _locationFormat)
                     ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
 
                     ReportPrinter.WriteBlankLine(_heMode)
@@ -254,19 +254,19 @@ Namespace Reporting
                     ReDim _rawCells(6) 'Clear the row
                     _rawCells(1) = StringTable.GetString(913811)
                     _rawCells(2) = ValueFormatter.FormatValue(_analysis.NumSubjects, StringTable.GetString(5586))
-                    _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.LoAa_Lower.Value, _title)
-                    _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoAa_Lower.SD, _yAxisLabel)
-                    _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.Ba.L6, _title)
-                    _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.Ba.U6, _title)
+                    _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.LoAa_Lower.Value, _locationFormat)
+                    _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoAa_Lower.SD, _spreadFormat)
+                    _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.Ba.L6, _locationFormat)
+                    _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.Ba.U6, _locationFormat)
                     ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
 
                     ReDim _rawCells(6) 'Clear the row
                     _rawCells(1) = StringTable.GetString(913860)
                     _rawCells(2) = ValueFormatter.FormatValue(_analysis.NumSubjects, StringTable.GetString(5586))
-                    _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.LoAa_Upper.Value, _title)
-                    _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoAa_Upper.SD, _yAxisLabel)
-                    _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.Ba.L7, _title)
-                    _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.Ba.U7, _title)
+                    _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.LoAa_Upper.Value, _locationFormat)
+                    _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoAa_Upper.SD, _spreadFormat)
+                    _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.Ba.L7, _locationFormat)
+                    _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.Ba.U7, _locationFormat)
                     ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
 
                     ReportPrinter.WriteBlankLine(_heMode)
@@ -278,7 +278,7 @@ Namespace Reporting
             ' This is the same table as the LoaCiType 0 block except for the title suffix and the
             ' confidence limits, which here come from each limit's own LCL and UCL. If LoaCiType
             ' is neither 0 nor 1, no limits table is written.
-            If 0 <> (_marginLeft And _analysis.LoaCiType = 1) Then
+            If 0 <> (_showBias And _analysis.LoaCiType = 1) Then
                 ApplyTitleLayout(8)
 
                 _pageIndex = 63
@@ -313,19 +313,19 @@ Namespace Reporting
                     ReDim _rawCells(6) 'Clear the row
                     _rawCells(1) = StringTable.GetString(913811)
                     _rawCells(2) = ValueFormatter.FormatValue(_analysis.NumSubjects, StringTable.GetString(5586))
-                    _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.Value, _title)
-                    _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.SD, _yAxisLabel)
-                    _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.LCL, _title)
-                    _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.UCL, _title)
+                    _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.Value, _locationFormat)
+                    _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.SD, _spreadFormat)
+                    _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.LCL, _locationFormat)
+                    _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.LoA_Lower.UCL, _locationFormat)
                     ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
 
                     ReDim _rawCells(6) 'Clear the row
                     _rawCells(1) = StringTable.GetString(913860)
                     _rawCells(2) = ValueFormatter.FormatValue(_analysis.NumSubjects, StringTable.GetString(5586))
-                    _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.Value, _title)
-                    _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.SD, _yAxisLabel)
-                    _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.LCL, _title)
-                    _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.UCL, _title)
+                    _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.Value, _locationFormat)
+                    _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.SD, _spreadFormat)
+                    _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.LCL, _locationFormat)
+                    _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.LoA_Upper.UCL, _locationFormat)
                     ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
 
                     ReportPrinter.WriteBlankLine(_heMode)
@@ -335,19 +335,19 @@ Namespace Reporting
                     ReDim _rawCells(6) 'Clear the row
                     _rawCells(1) = StringTable.GetString(913811)
                     _rawCells(2) = ValueFormatter.FormatValue(_analysis.NumSubjects, StringTable.GetString(5586))
-                    _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.LoAa_Lower.Value, _title)
-                    _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoAa_Lower.SD, _yAxisLabel)
-                    _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.LoAa_Lower.LCL, _title)
-                    _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.LoAa_Lower.UCL, _title)
+                    _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.LoAa_Lower.Value, _locationFormat)
+                    _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoAa_Lower.SD, _spreadFormat)
+                    _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.LoAa_Lower.LCL, _locationFormat)
+                    _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.LoAa_Lower.UCL, _locationFormat)
                     ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
 
                     ReDim _rawCells(6) 'Clear the row
                     _rawCells(1) = StringTable.GetString(913860)
                     _rawCells(2) = ValueFormatter.FormatValue(_analysis.NumSubjects, StringTable.GetString(5586))
-                    _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.LoAa_Upper.Value, _title)
-                    _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoAa_Upper.SD, _yAxisLabel)
-                    _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.LoAa_Upper.LCL, _title)
-                    _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.LoAa_Upper.UCL, _title)
+                    _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.LoAa_Upper.Value, _locationFormat)
+                    _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.LoAa_Upper.SD, _spreadFormat)
+                    _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.LoAa_Upper.LCL, _locationFormat)
+                    _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.LoAa_Upper.UCL, _locationFormat)
                     ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
 
                     ReportPrinter.WriteBlankLine(_heMode)
@@ -394,22 +394,22 @@ Namespace Reporting
                 If _measurementItems(30).ParagraphValues(0) = 1 Or _measurementItems(30).ParagraphValues(0) = 2 Then
                     ReDim _rawCells(6) 'Clear the row
                     _rawCells(1) = StringTable.GetString(916042)
-                    _rawCells(2) = ValueFormatter.FormatValue(_analysis.D.B.VB, _yAxisLabel)
-                    _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.Sigma2_dI, _yAxisLabel)
-                    _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.Sigma2_dw, _yAxisLabel)
-                    _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.Sigma2_d, _yAxisLabel)
-                    _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.Var_LoA, _yAxisLabel)
+                    _rawCells(2) = ValueFormatter.FormatValue(_analysis.D.B.VB, _spreadFormat)
+                    _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.Sigma2_dI, _spreadFormat)
+                    _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.Sigma2_dw, _spreadFormat)
+                    _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.Sigma2_d, _spreadFormat)
+                    _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.Var_LoA, _spreadFormat)
                     ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
                 End If
 
                 If _measurementItems(30).ParagraphValues(0) = 0 Or _measurementItems(30).ParagraphValues(0) = 2 Then
                     ReDim _rawCells(6) 'Clear the row
                     _rawCells(1) = StringTable.GetString(916085)
-                    _rawCells(2) = ValueFormatter.FormatValue(_analysis.D.Ba.VB, _yAxisLabel)
-                    _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.Sigma2_dIa, _yAxisLabel)
-                    _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.Sigma2_dwa, _yAxisLabel)
-                    _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.Sigma2_da, _yAxisLabel)
-                    _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.Var_LoAa, _yAxisLabel)
+                    _rawCells(2) = ValueFormatter.FormatValue(_analysis.D.Ba.VB, _spreadFormat)
+                    _rawCells(3) = ValueFormatter.FormatValue(_analysis.D.Sigma2_dIa, _spreadFormat)
+                    _rawCells(4) = ValueFormatter.FormatValue(_analysis.D.Sigma2_dwa, _spreadFormat)
+                    _rawCells(5) = ValueFormatter.FormatValue(_analysis.D.Sigma2_da, _spreadFormat)
+                    _rawCells(6) = ValueFormatter.FormatValue(_analysis.D.Var_LoAa, _spreadFormat)
                     ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
                 End If
 
@@ -456,22 +456,22 @@ Namespace Reporting
                     ' Each SD is the square root of the matching variance in the previous table;
                     ' for example, a variance of 0.0625 prints as 0.25. Math.Sqrt returns NaN for
                     ' a negative input, and the values go to the formatter without a check.
-                    _rawCells(2) = ValueFormatter.FormatValue(Math.Sqrt(_analysis.D.B.VB), _yAxisLabel)
-                    _rawCells(3) = ValueFormatter.FormatValue(Math.Sqrt(_analysis.D.Sigma2_dI), _yAxisLabel)
-                    _rawCells(4) = ValueFormatter.FormatValue(Math.Sqrt(_analysis.D.Sigma2_dw), _yAxisLabel)
-                    _rawCells(5) = ValueFormatter.FormatValue(Math.Sqrt(_analysis.D.Sigma2_d), _yAxisLabel)
-                    _rawCells(6) = ValueFormatter.FormatValue(Math.Sqrt(_analysis.D.Var_LoA), _yAxisLabel)
+                    _rawCells(2) = ValueFormatter.FormatValue(Math.Sqrt(_analysis.D.B.VB), _spreadFormat)
+                    _rawCells(3) = ValueFormatter.FormatValue(Math.Sqrt(_analysis.D.Sigma2_dI), _spreadFormat)
+                    _rawCells(4) = ValueFormatter.FormatValue(Math.Sqrt(_analysis.D.Sigma2_dw), _spreadFormat)
+                    _rawCells(5) = ValueFormatter.FormatValue(Math.Sqrt(_analysis.D.Sigma2_d), _spreadFormat)
+                    _rawCells(6) = ValueFormatter.FormatValue(Math.Sqrt(_analysis.D.Var_LoA), _spreadFormat)
                     ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
                 End If
 
                 If _measurementItems(30).ParagraphValues(0) = 0 Or _measurementItems(30).ParagraphValues(0) = 2 Then
                     ReDim _rawCells(6) 'Clear the row
                     _rawCells(1) = StringTable.GetString(916085)
-                    _rawCells(2) = ValueFormatter.FormatValue(Math.Sqrt(_analysis.D.Ba.VB), _yAxisLabel)
-                    _rawCells(3) = ValueFormatter.FormatValue(Math.Sqrt(_analysis.D.Sigma2_dIa), _yAxisLabel)
-                    _rawCells(4) = ValueFormatter.FormatValue(Math.Sqrt(_analysis.D.Sigma2_dwa), _yAxisLabel)
-                    _rawCells(5) = ValueFormatter.FormatValue(Math.Sqrt(_analysis.D.Sigma2_da), _yAxisLabel)
-                    _rawCells(6) = ValueFormatter.FormatValue(Math.Sqrt(_analysis.D.Var_LoAa), _yAxisLabel)
+                    _rawCells(2) = ValueFormatter.FormatValue(Math.Sqrt(_analysis.D.Ba.VB), _spreadFormat)
+                    _rawCells(3) = ValueFormatter.FormatValue(Math.Sqrt(_analysis.D.Sigma2_dIa), _spreadFormat)
+                    _rawCells(4) = ValueFormatter.FormatValue(Math.Sqrt(_analysis.D.Sigma2_dwa), _spreadFormat)
+                    _rawCells(5) = ValueFormatter.FormatValue(Math.Sqrt(_analysis.D.Sigma2_da), _spreadFormat)
+                    _rawCells(6) = ValueFormatter.FormatValue(Math.Sqrt(_analysis.D.Var_LoAa), _spreadFormat)
                     ReportPrinter.WriteRow(_rawCells(1), 0, _rawCells(2), 0, _rawCells(3), 0, _rawCells(4), 0, _rawCells(5), 0, _rawCells(6), 0, _heMode)
                 End If
 

@@ -6,9 +6,9 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
     Private _subjectCount As Integer
     Private _differences() As Double
     Private _precision As Integer
-    Private _title As String
+    Private _locationFormat As String
     Private _xAxisLabel As String
-    Private _yAxisLabel As String
+    Private _spreadFormat As String
     Private _unitLabel As String
     Private _footnote As String
     Private _panel As FENBEFEN.PanelFrm
@@ -41,8 +41,8 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
     Private _sections() As ReportTypes.SectionListType
     Private _frameWidth As Integer
     Private _frameHeight As Integer
-    Private _marginLeft As Integer
-    Private _marginTop As Integer
+    Private _showBias As Integer
+    Private _showPrecision As Integer
     Private _marginRight As Integer
     Private _marginBottom As Integer
     Private _gridSpacing As Integer
@@ -56,13 +56,13 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
     Private _scaleFactor As Double
     Private _scatterPoints() As BootSettings.ChartSeries
     Private _pointRadius As Double
-    Private _minValue As DataTypes.ValueType
+    Private _xValue As DataTypes.ValueType
     Private _maxValue As DataTypes.ValueType
-    Private _stepValue As DataTypes.ValueType
-    Private _originValue As DataTypes.ValueType
+    Private _yValue As DataTypes.ValueType
+    Private _subjectValue As DataTypes.ValueType
     Private _variableLabels As Integer
-    Private _columnWidths() As Integer
-    Private _rowHeights() As Integer
+    Private _xVarNumbers() As Integer
+    Private _yVarNumbers() As Integer
     Private _cachedResult As Object
     Private _tempState As Object
     Private _dpi As Integer
@@ -109,21 +109,21 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
         ValueTools.FillLabels(procedureNumber, _legends)
 
         'update variables, etc.
-        _title = ValueFormatter.GetFormat(_measurementItems(7).ParagraphValues(0), _precision)
+        _locationFormat = ValueFormatter.GetFormat(_measurementItems(7).ParagraphValues(0), _precision)
         _xAxisLabel = ValueFormatter.GetFormat(_measurementItems(9).ParagraphValues(0), _precision)
         _unitLabel = ValueFormatter.GetFormat(_measurementItems(10).ParagraphValues(0), _precision)
-        _yAxisLabel = ValueFormatter.GetFormat(_measurementItems(8).ParagraphValues(0), _precision)
+        _spreadFormat = ValueFormatter.GetFormat(_measurementItems(8).ParagraphValues(0), _precision)
 
-        ReDim _columnWidths(0)
-        ReDim _rowHeights(0)
+        ReDim _xVarNumbers(0)
+        ReDim _yVarNumbers(0)
         _rowCount = CType(_measurementItems(14).ParagraphValues(0), Integer)
         ' 0, 1 and 2 choose the layout. Any other value leaves Layout as it was, so no compute
         ' branch may run below.
         Select Case _rowCount
 
             Case 0       'two independent variables
-                SpecParser.ParseIndexList(1, _measurementItems(16).ParagraphValues(0), ReportSettings.SheetColumnCount, _analysis.NumVars1, _columnWidths, False, "")
-                SpecParser.ParseIndexList(1, _measurementItems(17).ParagraphValues(0), ReportSettings.SheetColumnCount, _analysis.NumVars2, _rowHeights, False, "")
+                SpecParser.ParseIndexList(1, _measurementItems(16).ParagraphValues(0), ReportSettings.SheetColumnCount, _analysis.NumVars1, _xVarNumbers, False, "")
+                SpecParser.ParseIndexList(1, _measurementItems(17).ParagraphValues(0), ReportSettings.SheetColumnCount, _analysis.NumVars2, _yVarNumbers, False, "")
                 ' The two-variable layout needs exactly one variable on each side. Each of the
                 ' four checks stops at ERR2 with its own message.
                 If _analysis.NumVars1 = 0 Then
@@ -149,8 +149,8 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
                 _analysis.LoaCiType = 1
 
             Case 1        'two measurements per subject
-                SpecParser.ParseIndexList(1, _measurementItems(2).ParagraphValues(0), ReportSettings.SheetColumnCount, _analysis.NumVars1, _columnWidths, False, "")
-                SpecParser.ParseIndexList(1, _measurementItems(3).ParagraphValues(0), ReportSettings.SheetColumnCount, _analysis.NumVars2, _rowHeights, False, "")
+                SpecParser.ParseIndexList(1, _measurementItems(2).ParagraphValues(0), ReportSettings.SheetColumnCount, _analysis.NumVars1, _xVarNumbers, False, "")
+                SpecParser.ParseIndexList(1, _measurementItems(3).ParagraphValues(0), ReportSettings.SheetColumnCount, _analysis.NumVars2, _yVarNumbers, False, "")
                 ' Paired measurements reject only an empty side. More than one variable per side
                 ' is accepted here.
                 If _analysis.NumVars1 = 0 Then
@@ -170,8 +170,8 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
                 ' variable on each side.
                 subjectVarCount = 0
                 SpecParser.ParseIndexList(1, _measurementItems(18).ParagraphValues(0), ReportSettings.SheetColumnCount, subjectVarCount, _highlightIndices, False, "")
-                SpecParser.ParseIndexList(1, _measurementItems(26).ParagraphValues(0), ReportSettings.SheetColumnCount, _analysis.NumVars1, _columnWidths, False, "")
-                SpecParser.ParseIndexList(1, _measurementItems(27).ParagraphValues(0), ReportSettings.SheetColumnCount, _analysis.NumVars2, _rowHeights, False, "")
+                SpecParser.ParseIndexList(1, _measurementItems(26).ParagraphValues(0), ReportSettings.SheetColumnCount, _analysis.NumVars1, _xVarNumbers, False, "")
+                SpecParser.ParseIndexList(1, _measurementItems(27).ParagraphValues(0), ReportSettings.SheetColumnCount, _analysis.NumVars2, _yVarNumbers, False, "")
                 If subjectVarCount = 0 Then
                     _footnote = StringTable.GetString(913115)
                     GoTo ERR2
@@ -216,8 +216,8 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
         _gridSpacing = CType(_measurementItems(64).ParagraphValues(0), Integer)
         _frameHeight = CType(_measurementItems(12).ParagraphValues(0), Integer)
         _tickLength = CType(_measurementItems(65).ParagraphValues(0), Integer)
-        _marginTop = CType(_measurementItems(21).ParagraphValues(0), Integer)
-        _marginLeft = CType(_measurementItems(22).ParagraphValues(0), Integer)
+        _showPrecision = CType(_measurementItems(21).ParagraphValues(0), Integer)
+        _showBias = CType(_measurementItems(22).ParagraphValues(0), Integer)
         _marginRight = CType(_measurementItems(23).ParagraphValues(0), Integer)
         _frameWidth = CType(_measurementItems(40).ParagraphValues(0), Integer)
 
