@@ -646,7 +646,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 				End With
 				_flagCount = 0
 				_scaleLimit = 0.0
-				_maxFactor = -1.7E+308
+				_previousXbar = -1.7E+308
 				For _barCount = 1 To _chartParams.obscount
 					If _barCount Mod 1000 = 0 Then
 						ProgressReporter.DoEvents()
@@ -655,14 +655,14 @@ Partial Friend NotInheritable Class XbarChartBuilder
 						End With
 					End If
 
-					_axisAngle = ChartTypes(_barCount).xbar
+					_currentXbar = ChartTypes(_barCount).xbar
 
 					' -1.7E+308 marks "no value"; a moving range needs both the previous and the
 					' current mean.
-					If _maxFactor <> -1.7E+308 And _axisAngle <> -1.7E+308 Then
+					If _previousXbar <> -1.7E+308 And _currentXbar <> -1.7E+308 Then
 
 						_flagCount += 1
-						ChartTypes(_barCount).Range = Abs(_maxFactor - _axisAngle)
+						ChartTypes(_barCount).Range = Abs(_previousXbar - _currentXbar)
 
 						MathHelper.WidenRange(ChartTypes(_barCount).Range, MinBarLower, MaxBarUpper)
 						_scaleLimit += ChartTypes(_barCount).Range
@@ -672,7 +672,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 					End If
 
 
-					If _axisAngle <> -1.7E+308 Then _maxFactor = _axisAngle
+					If _currentXbar <> -1.7E+308 Then _previousXbar = _currentXbar
 
 				Next
 				ProgressReporter.DoEvents()
@@ -723,10 +723,10 @@ Partial Friend NotInheritable Class XbarChartBuilder
 						If Not (_sectionGrid(ColumnIndex, 1) >= 0.0) Then _sectionGrid(ColumnIndex, 1) = 0.0
 						_sectionGrid(ColumnIndex, 1) = Sqrt(_sectionGrid(ColumnIndex, 1))
 
-						_stepSize = NormalDistribution.GetC4(_stressValues(ColumnIndex))
+						_c4Value = NormalDistribution.GetC4(_stressValues(ColumnIndex))
 						' Dividing by c4 for the count of individual values removes the bias of
 						' the sample SD as a sigma estimate.
-						_plotGridY(ColumnIndex, 1) = _sectionGrid(ColumnIndex, 1) / _stepSize
+						_plotGridY(ColumnIndex, 1) = _sectionGrid(ColumnIndex, 1) / _c4Value
 					End If
 				End If
 

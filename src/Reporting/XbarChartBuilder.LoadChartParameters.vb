@@ -68,16 +68,16 @@ Partial Friend NotInheritable Class XbarChartBuilder
             ' --- the response variable
             _chartParams.RespVar = SpecParser.ReadFirstValue(0, _annotationItems(208).ParagraphValues(0)) : _factorsB = New Factors.FactorType(1) {} : CellWriter.ReadVariables(_annotationItems(208).ParagraphValues(0), 0, 0, _retryCount, _factorsB)
 
-            _pageHeight = 0
+            _responseObsCount = 0
             ' _retryCount receives the number of variables ReadVariables found. With zero,
-            ' _pageHeight stays 0 and _extraText stays empty.
+            ' _responseObsCount stays 0 and _extraText stays empty.
             If _retryCount > 0 Then
                 ' only one variable
                 _chartParams.RespVar = _factorsB(1).Var.VarNo
                 _chartParams.RespVarFormat = _factorsB(1).Var.Format
                 _chartParams.RespVarDataType = _factorsB(1).Var.DataType
                 ' get the number of rows in the subgroup
-                _pageHeight = CellWriter.CountObservations(_chartParams.RespVar, _sectionId)
+                _responseObsCount = CellWriter.CountObservations(_chartParams.RespVar, _sectionId)
                 ' get the group label
                 _extraText = _factorsB(1).VarName
             End If
@@ -88,18 +88,18 @@ Partial Friend NotInheritable Class XbarChartBuilder
                 _chartParams.SubgroupVar = SpecParser.ReadFirstValue(0, _annotationItems(209).ParagraphValues(0)) : _factorsC = New Factors.FactorType(1) {} : CellWriter.ReadVariables(_annotationItems(209).ParagraphValues(0), 0, 0, _timeoutSeconds, _factorsC)
 
                 ' check if different number of values for each response variable
-                _marginTop = 0
+                _subgroupObsCount = 0
                 If _timeoutSeconds > 0 Then
                     ' only one variable
                     _chartParams.SubgroupVar = _factorsC(1).Var.VarNo
                     _chartParams.SubgroupVarFormat = _factorsC(1).Var.Format
                     _chartParams.SubgroupVarDataType = _factorsC(1).Var.DataType
                     ' get the number of rows in the subgroup
-                    _marginTop = CellWriter.CountObservations(_chartParams.SubgroupVar, _sectionId)
+                    _subgroupObsCount = CellWriter.CountObservations(_chartParams.SubgroupVar, _sectionId)
                 End If
             Else
                 ' A fixed subgroup size replaces the subgroup variable, so SubgroupVar and
-                ' _marginTop are not set on this path.
+                ' _subgroupObsCount are not set on this path.
                 _chartParams.SubgroupSize = _annotationItems(211).ParagraphValues(0)
             End If
 
@@ -176,14 +176,14 @@ Partial Friend NotInheritable Class XbarChartBuilder
                 _chartParams.StageVar = SpecParser.ReadFirstValue(0, _annotationItems(227).ParagraphValues(0)) : _factorsE = New Factors.FactorType(1) {} : CellWriter.ReadVariables(_annotationItems(227).ParagraphValues(0), 0, 0, _batchSize, _factorsE)
 
                 ' check if different number of values for each response variable
-                _marginLeft = 0
+                _stageObsCount = 0
                 If _batchSize > 0 Then
                     ' only one variable
                     _chartParams.StageVar = _factorsE(1).Var.VarNo
                     _chartParams.StageVarFormat = _factorsE(1).Var.Format
                     _chartParams.StageVarDataType = _factorsE(1).Var.DataType
                     ' get the number of rows in the subgroup
-                    _marginLeft = CellWriter.CountObservations(_chartParams.StageVar, _sectionId)
+                    _stageObsCount = CellWriter.CountObservations(_chartParams.StageVar, _sectionId)
                 End If
                 ' In staged mode the dialog's row method is replaced: 7 when a stage variable is
                 ' named, 6 otherwise. ChartRows.Method still holds the dialog value.
@@ -198,14 +198,14 @@ Partial Friend NotInheritable Class XbarChartBuilder
             If _chartParams.CalcRows.RowKeepMethod = 1 Then
                 _chartParams.KeepRowsCalcMultVar = SpecParser.ReadFirstValue(0, _annotationItems(242).ParagraphValues(0)) : _factorsK = New Factors.FactorType(1) {} : CellWriter.ReadVariables(_annotationItems(242).ParagraphValues(0), 0, 0, _warningCount, _factorsK)
 
-                _pageNumberStart = 0
+                _keepRowsObsCount = 0
                 If _warningCount > 0 Then
                     ' only one variable
                     _chartParams.KeepRowsCalcMultVar = _factorsK(1).Var.VarNo
                     _chartParams.KeepRowsCalcMultVarFormat = _factorsK(1).Var.Format
                     _chartParams.KeepRowsCalcMultVarDataType = _factorsK(1).Var.DataType
                     ' get the number of rows in the subgroup
-                    _pageNumberStart = CellWriter.CountObservations(_chartParams.KeepRowsCalcMultVar, _sectionId)
+                    _keepRowsObsCount = CellWriter.CountObservations(_chartParams.KeepRowsCalcMultVar, _sectionId)
                 End If
                 _chartParams.KeepRowsCalcMultVal = _annotationItems(243).ParagraphValues(0)
                 _sectionSuffix = StringTable.GetString(920577) & _annotationItems(242).ParagraphValues(0) & StringTable.GetString(920592) & _annotationItems(243).ParagraphValues(0)
@@ -213,14 +213,14 @@ Partial Friend NotInheritable Class XbarChartBuilder
             If _chartParams.CalcRows.RowKeepMethod = 2 Then
                 _chartParams.RemoveRowsCalcMultVar = SpecParser.ReadFirstValue(0, _annotationItems(244).ParagraphValues(0)) : _factorsL = New Factors.FactorType(1) {} : CellWriter.ReadVariables(_annotationItems(244).ParagraphValues(0), 0, 0, _messageCount, _factorsL)
 
-                _pageNumberEnd = 0
+                _removeRowsObsCount = 0
                 If _messageCount > 0 Then
                     ' only one variable
                     _chartParams.RemoveRowsCalcMultVar = _factorsL(1).Var.VarNo
                     _chartParams.RemoveRowsCalcMultVarFormat = _factorsL(1).Var.Format
                     _chartParams.RemoveRowsCalcMultVarDataType = _factorsL(1).Var.DataType
                     ' get the number of rows in the subgroup
-                    _pageNumberEnd = CellWriter.CountObservations(_chartParams.RemoveRowsCalcMultVar, _sectionId)
+                    _removeRowsObsCount = CellWriter.CountObservations(_chartParams.RemoveRowsCalcMultVar, _sectionId)
                 End If
                 _chartParams.RemoveRowsCalcMultVal = _annotationItems(245).ParagraphValues(0)
                 _sectionSuffix = StringTable.GetString(920577) & _annotationItems(244).ParagraphValues(0) & StringTable.GetString(920609) & _annotationItems(245).ParagraphValues(0)
@@ -336,26 +336,26 @@ Partial Friend NotInheritable Class XbarChartBuilder
 
         _chartParams.LabelVar = SpecParser.ReadFirstValue(0, _annotationItems(2).ParagraphValues(0)) : _factorsA = New Factors.FactorType(1) {} : CellWriter.ReadVariables(_annotationItems(2).ParagraphValues(0), 0, 0, _resolutionDpi, _factorsA)
 
-        _pageWidth = 0
+        _maxObsCount = 0
         If _resolutionDpi > 0 Then
             ' only one variable
             _chartParams.LabelVar = _factorsA(1).Var.VarNo
             _chartParams.LabelVarFormat = _factorsA(1).Var.Format
             _chartParams.LabelVarDataType = _factorsA(1).Var.DataType
             ' get the number of rows in the subgroup
-            _pageWidth = CellWriter.CountObservations(_chartParams.LabelVar, _sectionId)
+            _maxObsCount = CellWriter.CountObservations(_chartParams.LabelVar, _sectionId)
         End If
 
         _chartParams.PointLabelVar = SpecParser.ReadFirstValue(0, _annotationItems(228).ParagraphValues(0)) : _factorsD = New Factors.FactorType(1) {} : CellWriter.ReadVariables(_annotationItems(228).ParagraphValues(0), 0, 0, _delayCount, _factorsD)
 
-        _marginBottom = 0
+        _pointLabelObsCount = 0
         If _delayCount > 0 Then
             ' only one variable
             _chartParams.PointLabelVar = _factorsD(1).Var.VarNo
             _chartParams.PointLabelVarFormat = _factorsD(1).Var.Format
             _chartParams.PointLabelVarDataType = _factorsD(1).Var.DataType
             ' get the number of rows in the subgroup
-            _marginBottom = CellWriter.CountObservations(_chartParams.PointLabelVar, _sectionId)
+            _pointLabelObsCount = CellWriter.CountObservations(_chartParams.PointLabelVar, _sectionId)
         End If
 
         ' Multiple-column input: all response variables come from item 1. With none, the run stops
@@ -404,7 +404,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
         _extraNamesA(0) = _noteTexts(3) : _extraNamesB(0) = ""
         ReDim _valueTypesA(_labelIndex)
         _startNodeId = 0 : _memberCount = 0
-        ' Over all slots, _startNodeId ends as the highest column number and _pageWidth as the
+        ' Over all slots, _startNodeId ends as the highest column number and _maxObsCount as the
         ' largest observation count. _memberCount becomes 1 when two neighbouring response columns
         ' are more than one apart.
         For _panelIndex = 1 To _labelIndex
@@ -417,20 +417,20 @@ Partial Friend NotInheritable Class XbarChartBuilder
             ' here.
             If _panelIndex <= _chartParams.NumVars And _panelIndex > 1 Then If Math.Abs(_factorsO(_panelIndex).Var.VarNo - _factorsO(_panelIndex - 1).Var.VarNo) > 1 Then _memberCount = 1
             _printCount = CellWriter.CountObservations(_factorsO(_panelIndex).Var.VarNo, _sectionId)
-            If _printCount > _pageWidth Then _pageWidth = _printCount
+            If _printCount > _maxObsCount Then _maxObsCount = _printCount
             ProgressReporter.DoEvents()
         Next _panelIndex
 
         ' get the subgroup name if there is no labelVar specified
         If _chartParams.InputType = 0 Then
             If _chartParams.SubgroupType = 0 Then
-                _pageWidth = CellWriter.CountObservations(_chartParams.SubgroupVar, _sectionId)
+                _maxObsCount = CellWriter.CountObservations(_chartParams.SubgroupVar, _sectionId)
             Else
-                _pageWidth = CellWriter.CountObservations(_chartParams.RespVar, _sectionId)
+                _maxObsCount = CellWriter.CountObservations(_chartParams.RespVar, _sectionId)
             End If
         End If
         ' This count becomes NumRows, so rows run from 1 to this value.
-        _sectionId = _pageWidth
+        _sectionId = _maxObsCount
 
         ' get the variable names from the XL array
         If _chartParams.NumVars = 1 Then _memberCount = 1
@@ -550,14 +550,14 @@ Partial Friend NotInheritable Class XbarChartBuilder
                 _chartParams.StageVar = SpecParser.ReadFirstValue(0, _annotationItems(227).ParagraphValues(0)) : _factorsE = New Factors.FactorType(1) {} : CellWriter.ReadVariables(_annotationItems(227).ParagraphValues(0), 0, 0, _batchSize, _factorsE)
 
                 ' check if different number of values for each response variable
-                _marginLeft = 0
+                _stageObsCount = 0
                 If _batchSize > 0 Then
                     ' only one variable
                     _chartParams.StageVar = _factorsE(1).Var.VarNo
                     _chartParams.StageVarFormat = _factorsE(1).Var.Format
                     _chartParams.StageVarDataType = _factorsE(1).Var.DataType
                     ' get the number of rows in the subgroup
-                    _marginLeft = CellWriter.CountObservations(_chartParams.StageVar, _sectionId)
+                    _stageObsCount = CellWriter.CountObservations(_chartParams.StageVar, _sectionId)
                 End If
                 _chartParams.CalcRows.Method = 7
             Else
@@ -568,14 +568,14 @@ Partial Friend NotInheritable Class XbarChartBuilder
             If _chartParams.CalcRows.RowKeepMethod = 1 Then
                 _chartParams.KeepRowsCalcMultVar = SpecParser.ReadFirstValue(0, _annotationItems(247).ParagraphValues(0)) : _factorsK = New Factors.FactorType(1) {} : CellWriter.ReadVariables(_annotationItems(247).ParagraphValues(0), 0, 0, _warningCount, _factorsK)
 
-                _pageNumberStart = 0
+                _keepRowsObsCount = 0
                 If _warningCount > 0 Then
                     ' only one variable
                     _chartParams.KeepRowsCalcMultVar = _factorsK(1).Var.VarNo
                     _chartParams.KeepRowsCalcMultVarFormat = _factorsK(1).Var.Format
                     _chartParams.KeepRowsCalcMultVarDataType = _factorsK(1).Var.DataType
                     ' get the number of rows in the subgroup
-                    _pageNumberStart = CellWriter.CountObservations(_chartParams.KeepRowsCalcMultVar, _sectionId)
+                    _keepRowsObsCount = CellWriter.CountObservations(_chartParams.KeepRowsCalcMultVar, _sectionId)
                 End If
                 _chartParams.KeepRowsCalcMultVal = _annotationItems(248).ParagraphValues(0)
                 _sectionSuffix = StringTable.GetString(920577) & _annotationItems(247).ParagraphValues(0) & StringTable.GetString(920592) & _annotationItems(248).ParagraphValues(0)
@@ -583,14 +583,14 @@ Partial Friend NotInheritable Class XbarChartBuilder
             If _chartParams.CalcRows.RowKeepMethod = 2 Then
                 _chartParams.RemoveRowsCalcMultVar = SpecParser.ReadFirstValue(0, _annotationItems(249).ParagraphValues(0)) : _factorsL = New Factors.FactorType(1) {} : CellWriter.ReadVariables(_annotationItems(249).ParagraphValues(0), 0, 0, _messageCount, _factorsL)
 
-                _pageNumberEnd = 0
+                _removeRowsObsCount = 0
                 If _messageCount > 0 Then
                     ' only one variable
                     _chartParams.RemoveRowsCalcMultVar = _factorsL(1).Var.VarNo
                     _chartParams.RemoveRowsCalcMultVarFormat = _factorsL(1).Var.Format
                     _chartParams.RemoveRowsCalcMultVarDataType = _factorsL(1).Var.DataType
                     ' get the number of rows in the subgroup
-                    _pageNumberEnd = CellWriter.CountObservations(_chartParams.RemoveRowsCalcMultVar, _sectionId)
+                    _removeRowsObsCount = CellWriter.CountObservations(_chartParams.RemoveRowsCalcMultVar, _sectionId)
                 End If
                 _chartParams.RemoveRowsCalcMultVal = _annotationItems(250).ParagraphValues(0)
                 _sectionSuffix = StringTable.GetString(920577) & _annotationItems(249).ParagraphValues(0) & StringTable.GetString(920609) & _annotationItems(250).ParagraphValues(0)

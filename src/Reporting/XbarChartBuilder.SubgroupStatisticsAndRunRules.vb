@@ -75,7 +75,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 				' Standard error of the subgroup mean, sigma / sqrt(n). For example, sigma 2 with
 				' n 4 gives 1, and PrimaryMult 3 then puts the limits at mean ± 3. The Count > 0
 				' test keeps Sqrt from dividing by zero.
-				_plotAngle = SigmaMultiplierTable(ColumnIndex, SubIndex) / Sqrt(ChartTypes(_barCount).Count)
+				_limitSigma = SigmaMultiplierTable(ColumnIndex, SubIndex) / Sqrt(ChartTypes(_barCount).Count)
 
 				If _chartParams.FixedMeanInt = 0 Then
 					_chartParams.Mean(ColumnIndex) = _meanTable(ColumnIndex, 1)
@@ -84,17 +84,17 @@ Partial Friend NotInheritable Class XbarChartBuilder
 				End If
 
 				If _chartParams.PrimaryFlag = 1 Then
-					_axisOrigin = _chartParams.PrimaryMult * _plotAngle
-					ChartTypes(_barCount).XPriLimits.Upper = _chartParams.Mean(ColumnIndex) + _axisOrigin
-					ChartTypes(_barCount).XPriLimits.Lower = _chartParams.Mean(ColumnIndex) - _axisOrigin
+					_limitWidth = _chartParams.PrimaryMult * _limitSigma
+					ChartTypes(_barCount).XPriLimits.Upper = _chartParams.Mean(ColumnIndex) + _limitWidth
+					ChartTypes(_barCount).XPriLimits.Lower = _chartParams.Mean(ColumnIndex) - _limitWidth
 					MathHelper.WidenRange(ChartTypes(_barCount).XPriLimits.Upper, _dofWeight, _dofScale)
 					MathHelper.WidenRange(ChartTypes(_barCount).XPriLimits.Lower, _dofWeight, _dofScale)
 				End If
 
 				If _chartParams.SecondaryFlag = 1 Then
-					_axisOrigin = (_chartParams.SecondaryMult * _plotAngle)
-					ChartTypes(_barCount).XSecLimits.Upper = _chartParams.Mean(ColumnIndex) + _axisOrigin
-					ChartTypes(_barCount).XSecLimits.Lower = _chartParams.Mean(ColumnIndex) - _axisOrigin
+					_limitWidth = (_chartParams.SecondaryMult * _limitSigma)
+					ChartTypes(_barCount).XSecLimits.Upper = _chartParams.Mean(ColumnIndex) + _limitWidth
+					ChartTypes(_barCount).XSecLimits.Lower = _chartParams.Mean(ColumnIndex) - _limitWidth
 					MathHelper.WidenRange(ChartTypes(_barCount).XSecLimits.Upper, _dofWeight, _dofScale)
 					MathHelper.WidenRange(ChartTypes(_barCount).XSecLimits.Lower, _dofWeight, _dofScale)
 				End If
@@ -112,7 +112,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
 						_stressLimit = NormalDistribution.D3Factor(ChartTypes(_barCount).Count, LowerLimitValues)
 					End If
 
-					_plotAngle = _stressLimit * SigmaMultiplierTable(ColumnIndex, SubIndex)
+					_limitSigma = _stressLimit * SigmaMultiplierTable(ColumnIndex, SubIndex)
 				Else
 					If ChartTypes(_barCount).Count = _chartParams.MaxCount Then
 						UpperFactor = _chartParams.f1mc
@@ -122,19 +122,19 @@ Partial Friend NotInheritable Class XbarChartBuilder
 					End If
 
 					_chartParams.Mean(ColumnIndex) = F1CenterTable(ColumnIndex, SubIndex)
-					_plotAngle = UpperFactor * SigmaMultiplierTable(ColumnIndex, SubIndex)
+					_limitSigma = UpperFactor * SigmaMultiplierTable(ColumnIndex, SubIndex)
 				End If
 
 				If _chartParams.PrimaryFlag = 1 Then
-					_axisOrigin = _chartParams.PrimaryMult * (_plotAngle)
-					ChartTypes(_barCount).Rprilimits.Upper = _chartParams.Mean(ColumnIndex) + _axisOrigin
+					_limitWidth = _chartParams.PrimaryMult * (_limitSigma)
+					ChartTypes(_barCount).Rprilimits.Upper = _chartParams.Mean(ColumnIndex) + _limitWidth
 
 					' The range or SD lower limit is floored at zero because neither statistic can
 					' be negative.
-					If _chartParams.Mean(ColumnIndex) - _axisOrigin < 0.0# Then
+					If _chartParams.Mean(ColumnIndex) - _limitWidth < 0.0# Then
 						ChartTypes(_barCount).Rprilimits.Lower = 0.0#
 					Else
-						ChartTypes(_barCount).Rprilimits.Lower = _chartParams.Mean(ColumnIndex) - _axisOrigin
+						ChartTypes(_barCount).Rprilimits.Lower = _chartParams.Mean(ColumnIndex) - _limitWidth
 					End If
 
 					MathHelper.WidenRange(ChartTypes(_barCount).Rprilimits.Upper, _thresholdValue, _gravityValue)
@@ -142,13 +142,13 @@ Partial Friend NotInheritable Class XbarChartBuilder
 				End If
 
 				If _chartParams.SecondaryFlag = 1 Then
-					_axisOrigin = _chartParams.SecondaryMult * _plotAngle
-					ChartTypes(_barCount).RSecLimits.Upper = _chartParams.Mean(ColumnIndex) + _axisOrigin
+					_limitWidth = _chartParams.SecondaryMult * _limitSigma
+					ChartTypes(_barCount).RSecLimits.Upper = _chartParams.Mean(ColumnIndex) + _limitWidth
 
-					If _chartParams.Mean(ColumnIndex) - _axisOrigin < 0.0# Then
+					If _chartParams.Mean(ColumnIndex) - _limitWidth < 0.0# Then
 						ChartTypes(_barCount).RSecLimits.Lower = 0.0#
 					Else
-						ChartTypes(_barCount).RSecLimits.Lower = _chartParams.Mean(ColumnIndex) - _axisOrigin
+						ChartTypes(_barCount).RSecLimits.Lower = _chartParams.Mean(ColumnIndex) - _limitWidth
 					End If
 
 					MathHelper.WidenRange(ChartTypes(_barCount).RSecLimits.Upper, _thresholdValue, _gravityValue)

@@ -9,7 +9,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
     Dim _maxX As Double
     Dim _breakParm As ReportTypes.BreakParmType
     Dim _pointCount As Integer
-    Dim _stepSize As Double
+    Dim _c4Value As Double
     Dim PreviousCenter As Double
     Dim BaseCenter As Double
     Dim AdjustedMinCount As Double
@@ -95,7 +95,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
     Dim _factorCount As Integer
     Dim _combinationCount As Integer
     Dim _minFactor As Double
-    Dim _maxFactor As Double
+    Dim _previousXbar As Double
     Dim _factorsA() As Factors.FactorType
     Dim _factorsB() As Factors.FactorType
     Dim _factorsC() As Factors.FactorType
@@ -127,11 +127,11 @@ Partial Friend NotInheritable Class XbarChartBuilder
     Dim _scaleValue As Double
     Dim _printCount As Integer
     Dim _printType As MatrixPrinter.MatPrintType
-    Dim _pageWidth As Integer
-    Dim _pageHeight As Integer
-    Dim _marginTop As Integer
-    Dim _marginBottom As Integer
-    Dim _marginLeft As Integer
+    Dim _maxObsCount As Integer
+    Dim _responseObsCount As Integer
+    Dim _subgroupObsCount As Integer
+    Dim _pointLabelObsCount As Integer
+    Dim _stageObsCount As Integer
     Dim _marginRight As Integer
     Dim _columnHeaders() As String
     Dim ValueCount As Integer
@@ -142,8 +142,8 @@ Partial Friend NotInheritable Class XbarChartBuilder
     Dim _lastRow As Integer
     Dim _firstColumn As Integer
     Dim _lastColumn As Integer
-    Dim _pageNumberStart As Integer
-    Dim _pageNumberEnd As Integer
+    Dim _keepRowsObsCount As Integer
+    Dim _removeRowsObsCount As Integer
     Dim _copyCount As Integer
     Dim _copyIndex As Integer
     Dim _collateCount As Integer
@@ -266,7 +266,7 @@ Partial Friend NotInheritable Class XbarChartBuilder
     Dim SigmaMultiplierTable(,) As Double
     Dim _plotGridY(,) As Double
     Dim _plotGridZ(,) As Double
-    Dim _plotAngle As Double
+    Dim _limitSigma As Double
     Dim _scatterPlots() As ScatterPlots.ScatterPlotType
     Dim _plotTitle As String
     Dim _scatPlotMake As ReportTypes.ScatPlotMakeType
@@ -289,13 +289,13 @@ Partial Friend NotInheritable Class XbarChartBuilder
     Dim _axisMin As Double
     Dim _axisMax As Double
     Dim _axisStep As Double
-    Dim _axisOrigin As Double
+    Dim _limitWidth As Double
     Dim _axisScale As Double
     Dim _axisOffset As Double
     Dim _axisIndices() As Integer
     Dim _axisLength As Double
     Dim _axisCount As Integer
-    Dim _axisAngle As Double
+    Dim _currentXbar As Double
     Dim _axisIndex As Integer
     Dim _factorsO() As Factors.FactorType
     Dim _varInfo As ImportModels.VarInfoType
