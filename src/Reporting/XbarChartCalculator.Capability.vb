@@ -185,12 +185,12 @@ Namespace Reporting
                             Inertia = _parameters.capcount(_rowIndex) - 1
                             Ratio = _parameters.cpk(_rowIndex) * _parameters.cpk(_rowIndex) / (2 * (Inertia - 2)) * (1 + 6 / Inertia)
                             Ratio = Ratio + Inertia / (9 * (Inertia - 2)) / _parameters.capcount(_rowIndex)
-                            Area = NormalDistribution.ComputeNormalQuantile(Deflection / 2)
+                            Area = NormalDistribution.ComputeNormalQuantile(SignificanceLevel / 2)
                             ' Abs keeps the square root real when Inertia - 2 is negative, which
                             ' happens with only two values (Inertia = 1).
                             Ratio = Area * Math.Sqrt(Math.Abs(Ratio))
                             ' Ratio carries the sign of Area, so cpkLower falls below cpk only
-                            ' when the quantile at Deflection / 2 is negative.
+                            ' when the quantile at SignificanceLevel / 2 is negative.
                             _parameters.cpkLower(_rowIndex) = _parameters.cpk(_rowIndex) + Ratio
                             _parameters.cpkUpper(_rowIndex) = _parameters.cpk(_rowIndex) - Ratio
                         End If
@@ -201,8 +201,8 @@ Namespace Reporting
                         _parameters.CP(_rowIndex) = (_parameters.zupper(_rowIndex) - _parameters.zlower(_rowIndex)) / 6
                         If _parameters.capcount(_rowIndex) > 1 Then
                             Inertia = _parameters.capcount(_rowIndex) - 1       'Inertia = Degrees of freedom
-                            Tolerance = NormalDistribution.ChiSquare(Deflection / 2, _parameters.capcount(_rowIndex) - 1)
-                            Moment = NormalDistribution.ChiSquare(1 - Deflection / 2, _parameters.capcount(_rowIndex) - 1)
+                            Tolerance = NormalDistribution.ChiSquare(SignificanceLevel / 2, _parameters.capcount(_rowIndex) - 1)
+                            Moment = NormalDistribution.ChiSquare(1 - SignificanceLevel / 2, _parameters.capcount(_rowIndex) - 1)
                             ' The Cp bounds scale Cp by the square root of a chi-square quantile
                             ' over the n - 1 degrees of freedom in Inertia.
                             _parameters.cpLower(_rowIndex) = _parameters.CP(_rowIndex) * Math.Sqrt(Math.Abs(Tolerance / Inertia))

@@ -599,12 +599,12 @@ Partial Friend NotInheritable Class XbarChartCalculator
             ' range of two points.
             If _parameters.MaxCount > 1 Then
                 Capacity = NormalDistribution.GetD2(_parameters.MaxCount, Coefficients)
-                Elongation = NormalDistribution.GetD3(_parameters.MaxCount, Results)
+                D3Factor = NormalDistribution.GetD3(_parameters.MaxCount, Results)
                 Load = NormalDistribution.GetC4(_parameters.MaxCount)
                 _parameters.f1mc = NormalDistribution.GetF1(_parameters.MaxCount, Load)
             Else
                 Capacity = NormalDistribution.GetD2(2, Coefficients)
-                Elongation = NormalDistribution.GetD3(2, Results)
+                D3Factor = NormalDistribution.GetD3(2, Results)
                 Load = NormalDistribution.GetC4(2)
                 _parameters.f1mc = NormalDistribution.GetF1(2, Load)
             End If
@@ -719,7 +719,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
                     Anchor = 0
             End Select
             SecondStageBase = Load
-            _parameters.d3mc = Elongation
+            _parameters.d3mc = D3Factor
             FirstStageBase = Capacity
             ' Column 0 is the fixed sigma. Precision 0 gives 0, StageType 0 uses one FixedSigma
             ' for all segments, and otherwise each segment takes its own Period. Segments past

@@ -13,12 +13,12 @@ Friend NotInheritable Partial Class XbarChartCalculator
             If (_parameters.RangeChart = 0) Then
                 ChartD3Value = _parameters.d3mc
                 Factor = FirstStageBase
-                Yield = NormalDistribution.GetD3(_parameters.mincount(_rowIndex), Results)
+                MinCountD3 = NormalDistribution.GetD3(_parameters.mincount(_rowIndex), Results)
                 Limit = NormalDistribution.GetD2(_parameters.mincount(_rowIndex), Coefficients)
                 Capacity = MathHelper.Max(Factor, Limit)
                 Stress = ControlLimitTable(_rowIndex, Anchor)
                 Angle = ChartD3Value * _sigmaTable(_rowIndex, Anchor)
-                Slope = Yield * _sigmaTable(_rowIndex, Anchor)
+                Slope = MinCountD3 * _sigmaTable(_rowIndex, Anchor)
                 Rotation = MathHelper.Max(Angle, Slope)
                 ' Read before this row's bands move Lambda and Kappa, so Quotient and Baseline
                 ' hold the extent as it stood after the previous row.
@@ -27,13 +27,13 @@ Friend NotInheritable Partial Class XbarChartCalculator
             Else
                 Thickness = SecondStageBase
                 Force = _parameters.f1mc
-                Cover = NormalDistribution.GetC4(_parameters.mincount(_rowIndex))
-                Displacement = NormalDistribution.GetF1(_parameters.mincount(_rowIndex), Cover)
-                Load = MathHelper.Max(Thickness, Cover)
-                Weight = MathHelper.Max(Force, Displacement)
+                MinCountC4 = NormalDistribution.GetC4(_parameters.mincount(_rowIndex))
+                MinCountF1 = NormalDistribution.GetF1(_parameters.mincount(_rowIndex), MinCountC4)
+                Load = MathHelper.Max(Thickness, MinCountC4)
+                Weight = MathHelper.Max(Force, MinCountF1)
                 Stress = Jacobian(_rowIndex, Anchor)
                 Angle = Force * _sigmaTable(_rowIndex, Anchor)
-                Slope = Displacement * _sigmaTable(_rowIndex, Anchor)
+                Slope = MinCountF1 * _sigmaTable(_rowIndex, Anchor)
                 Rotation = MathHelper.Max(Angle, Slope)
                 Quotient = Mu
                 Baseline = Phi

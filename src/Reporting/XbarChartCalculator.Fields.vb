@@ -12,16 +12,16 @@ Partial Friend NotInheritable Class XbarChartCalculator
     Dim BiasCorrectionFactor As Double
     Dim Thickness As Double
     Dim SecondStageBase As Double
-    Dim Cover As Double
+    Dim MinCountC4 As Double
     Dim Load As Double
     Dim NodeCount As Integer
     Dim Stress As Double
     Dim IterationLimit As Integer
     Dim Tolerance As Double
     Dim Moment As Double
-    Dim Shear As Double
-    Dim Axial As Double
-    Dim Deflection As Double
+    Dim ChiSquareTerm As Double
+    Dim ChiSquareSum As Double
+    Dim SignificanceLevel As Double
     ''' <summary>
     ''' Arrays declared without a size stay Nothing until assigned or ReDim'd. Reading Length or an
     ''' element before that throws NullReferenceException, and ReDim without Preserve discards any
@@ -35,12 +35,12 @@ Partial Friend NotInheritable Class XbarChartCalculator
     Dim Area As Double
     Dim Inertia As Double
     Dim FlagText As String
-    Dim Rebar As Double
+    Dim ChiSquareProb As Double
     Dim RebarSpacing As Double
     Dim Offset As Double
     Dim Pressure As Double
-    Dim Temperature As Double
-    Dim Density As Double
+    Dim CusumMax As Double
+    Dim CusumMin As Double
     ''' <summary>
     ''' VB sizes this array by its upper bound, so it holds 26 elements with indices 0 through 25. A
     ''' loop to 25 inclusive stays in range; index 26 throws IndexOutOfRangeException.
@@ -56,8 +56,8 @@ Partial Friend NotInheritable Class XbarChartCalculator
     ''' </summary>
     Dim Results(25) As Double
     Dim ChartD3Value As Double
-    Dim Yield As Double
-    Dim Elongation As Double
+    Dim MinCountD3 As Double
+    Dim D3Factor As Double
     Dim Strain As Double
     Dim Curvature As Double
     Dim StepIndex As Integer
@@ -69,7 +69,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
     Dim Mass As Double
     Dim Weight As Double
     Dim Force As Double
-    Dim Displacement As Double
+    Dim MinCountF1 As Double
     Dim Rotation As Double
     Dim Angle As Double
     Dim Slope As Double

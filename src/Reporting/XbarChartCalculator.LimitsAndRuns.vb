@@ -109,12 +109,12 @@ Partial Friend NotInheritable Class XbarChartCalculator
                     ' A full subgroup uses the value stored in d3mc; other sizes compute the
                     ' factor from Count.
                     If XbarPoints(_segmentIndex).Count = _parameters.MaxCount Then
-                        Elongation = _parameters.d3mc
+                        D3Factor = _parameters.d3mc
                     Else
-                        Elongation = NormalDistribution.GetD3(XbarPoints(_segmentIndex).Count, Results)
+                        D3Factor = NormalDistribution.GetD3(XbarPoints(_segmentIndex).Count, Results)
                     End If
 
-                    Damping = Elongation * _sigmaTable(_rowIndex, Anchor)
+                    Damping = D3Factor * _sigmaTable(_rowIndex, Anchor)
                 Else
 
                     If XbarPoints(_segmentIndex).Count = _parameters.MaxCount Then

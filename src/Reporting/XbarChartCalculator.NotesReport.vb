@@ -45,7 +45,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
         Else
             FlagText = FlagText & StringTable.GetString(988196) & Format(_parameters.Sigma(_rowIndex), "")
         End If
-        FlagText = FlagText & StringTable.GetString(198178) & _messages(102) & StringTable.GetString(567839) & ValueFormatter.FormatValue(Deflection, StringTable.GetString(892374))
+        FlagText = FlagText & StringTable.GetString(198178) & _messages(102) & StringTable.GetString(567839) & ValueFormatter.FormatValue(SignificanceLevel, StringTable.GetString(892374))
 		ReportPrinter.WriteCells(FlagText, 0, HeadKind)
 
         ReportPrinter.WriteBlankLine(HeadKind)
@@ -68,7 +68,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
 		
         ' These are the running totals for the chi-square table, and all must start at zero for
         ' each report section.
-        Axial = 0.0#
+        ChiSquareSum = 0.0#
 		NodeCount = 0
 		Drift = 0.0#
 		Jerk = 0.0#
@@ -124,16 +124,16 @@ Partial Friend NotInheritable Class XbarChartCalculator
                 ' observed 8 against expected 6 gives (8-6)^2/6 = 0.667.
                 If (Drift > 5 Or Threshold = 8 Or SectionCount = 1) And SectionCount < 2 Then
                     NodeCount = NodeCount + 1
-                    Shear = (Jerk - Drift) * (Jerk - Drift) / Drift
+                    ChiSquareTerm = (Jerk - Drift) * (Jerk - Drift) / Drift
                     Drift = 0.0#
                     Jerk = 0.0#
                     If SectionCount = 1 Then SectionCount = 2
                 Else
                     ' Rows whose pool is still open print 0 here. The pool's whole term appears on
                     ' the row that closes it.
-                    Shear = 0.0#
+                    ChiSquareTerm = 0.0#
                 End If
-                Axial = Axial + Shear
+                ChiSquareSum = ChiSquareSum + ChiSquareTerm
                 Values(3) = ValueFormatter.FormatValue(CDbl(_parameters.Freq(_rowIndex, Threshold)), StringTable.GetString(907501))
                 Values(4) = ValueFormatter.FormatValue(Delta * _parameters.capcount(_rowIndex), StringTable.GetString(907501))
                 Ductility = _parameters.Freq(_rowIndex, Threshold) - Delta * _parameters.capcount(_rowIndex)
@@ -142,12 +142,12 @@ Partial Friend NotInheritable Class XbarChartCalculator
                 Values(7) = ValueFormatter.FormatValue(100.0# * Delta, StringTable.GetString(907501))
                 Ductility = 100.0# * _parameters.Freq(_rowIndex, Threshold) / _parameters.capcount(_rowIndex) - 100.0# * Delta
                 Values(8) = ValueFormatter.FormatValue(Ductility, StringTable.GetString(907501))
-                Values(9) = ValueFormatter.FormatValue(Shear, StringTable.GetString(894086))
+                Values(9) = ValueFormatter.FormatValue(ChiSquareTerm, StringTable.GetString(894086))
                 ReportPrinter.WriteRow(Values(1), StepIndex, Values(2), StepIndex, Values(3), StepIndex, Values(4), StepIndex, Values(5), StepIndex, Values(6), StepIndex, Values(7), StepIndex, Values(8), StepIndex, Values(9), StepIndex, HeadKind)
             Next
         Else
-            Axial = 0.0#
-            Shear = 0.0#
+            ChiSquareSum = 0.0#
+            ChiSquareTerm = 0.0#
         End If
 		ProgressReporter.DoEvents()
 		' The total row shows capcount in both count columns and fixed shares of 100 and 0, not
@@ -159,7 +159,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
         Values(6) = ValueFormatter.FormatValue(100, StringTable.GetString(907501))
         Values(7) = ValueFormatter.FormatValue(100, StringTable.GetString(907501))
         Values(8) = ValueFormatter.FormatValue(0, StringTable.GetString(907501))
-        Values(9) = ValueFormatter.FormatValue(Axial, StringTable.GetString(894086))
+        Values(9) = ValueFormatter.FormatValue(ChiSquareSum, StringTable.GetString(894086))
 
         ReportPrinter.WriteRow(_messages(48), 0, StringTable.GetString(50054), 0, Values(3), StepIndex, Values(4), StepIndex, Values(5), StepIndex, Values(6), StepIndex, Values(7), StepIndex, Values(8), StepIndex, Values(9), StepIndex, HeadKind)
 		ReportPrinter.WriteBlankLine(HeadKind)
@@ -169,17 +169,17 @@ Partial Friend NotInheritable Class XbarChartCalculator
         ElementCount = NodeCount - 1
 		If _parameters.FixedMeanInt = 0 Then ElementCount = ElementCount - 1 'Reduce by 1 for interval mean estimated
         If Precision = 0 Then ElementCount = ElementCount - 1 ' reduce again by 1 If sigma Is estimated
-		If ElementCount >= 1 Then Rebar = 1.0# - NormalDistribution.ChiSquareCdf(Axial, ElementCount) Else Rebar = 0.0#
-        ' Rebar below Deflection selects the first verdict string, otherwise the second. The two
+		If ElementCount >= 1 Then ChiSquareProb = 1.0# - NormalDistribution.ChiSquareCdf(ChiSquareSum, ElementCount) Else ChiSquareProb = 0.0#
+        ' ChiSquareProb below SignificanceLevel selects the first verdict string, otherwise the second. The two
         ' lines after follow the same rule with their own figures.
-        If Rebar < Deflection Then
+        If ChiSquareProb < SignificanceLevel Then
             FlagText = StringTable.GetString(967627)
         Else
             FlagText = StringTable.GetString(988304)
         End If
-		FlagText = StringTable.GetString(988329) & Format(Axial, StringTable.GetString(894086)) & StringTable.GetString(988388) & Format(Rebar, StringTable.GetString(892374)) & StringTable.GetString(988421) & FlagText & StringTable.GetString(198807)
+		FlagText = StringTable.GetString(988329) & Format(ChiSquareSum, StringTable.GetString(894086)) & StringTable.GetString(988388) & Format(ChiSquareProb, StringTable.GetString(892374)) & StringTable.GetString(988421) & FlagText & StringTable.GetString(198807)
         ReportPrinter.WriteCells(FlagText, 0, HeadKind)
-        If Conductivity < Deflection Then
+        If Conductivity < SignificanceLevel Then
             FlagText = StringTable.GetString(967627)
         Else
             FlagText = StringTable.GetString(988304)
@@ -187,7 +187,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
 
         FlagText = StringTable.GetString(988478) & Format(Viscosity, StringTable.GetString(894086)) & StringTable.GetString(988388) & Format(Conductivity, StringTable.GetString(892374)) & StringTable.GetString(988421) & FlagText & StringTable.GetString(198807)
         ReportPrinter.WriteCells(FlagText, 0, HeadKind)
-        If Height < Deflection Then
+        If Height < SignificanceLevel Then
             FlagText = StringTable.GetString(967627)
         Else
             FlagText = StringTable.GetString(988304)

@@ -159,8 +159,8 @@ Partial Friend NotInheritable Class XbarChartCalculator
 
     Private Sub ComputeCusum()
         ' The clamp bounds are plus and minus CusumH.
-        Temperature = _parameters.CusumH
-        Density = (-_parameters.CusumH)
+        CusumMax = _parameters.CusumH
+        CusumMin = (-_parameters.CusumH)
 
         For _rowIndex = 1 To Bins
 
@@ -208,8 +208,8 @@ Partial Friend NotInheritable Class XbarChartCalculator
                             ' The lower sum is kept positive in Acceleration and stored negated.
                             XbarPoints(_segmentIndex).Cusum.Lower = -Acceleration
 
-                            MathHelper.WidenRange(Velocity, Density, Temperature)
-                            MathHelper.WidenRange(-Acceleration, Density, Temperature)
+                            MathHelper.WidenRange(Velocity, CusumMin, CusumMax)
+                            MathHelper.WidenRange(-Acceleration, CusumMin, CusumMax)
 
                             ' CuSumRestart 0 restarts at zero and 1 restarts at half of H. Any
                             ' other value leaves the sum above H.

@@ -288,7 +288,7 @@ Namespace Reporting
             End If
 
             Omega = MathHelper.ReadDouble(_resultRows(32).Values(0))
-            Deflection = MathHelper.ReadDouble(_resultRows(19).Values(0))
+            SignificanceLevel = MathHelper.ReadDouble(_resultRows(19).Values(0))
 
             ' Each spec limit and the target carry their own flag, filled in by ParseSampleText
             ' from the cell text.
