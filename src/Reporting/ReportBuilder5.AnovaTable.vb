@@ -107,10 +107,10 @@ Partial Friend NotInheritable Class ReportBuilder5
 
             'See if on a variable
             _gridColumns = 0
-            For _colorIndex = 1 To _model.NAX
+            For _xIndex = 1 To _model.NAX
                 ' The index into df is shifted by 1 - NoInt, so it is shifted by one extra place
                 ' when the model has an intercept.
-                _markerSize = _model.i(_colorIndex) + (1 - _model.Mdl.NoInt)
+                _markerSize = _model.i(_xIndex) + (1 - _model.Mdl.NoInt)
                 ' A term gets a row only if at least one of the NAX variables maps to it;
                 ' otherwise nothing is printed for that term.
                 If _model.Mdl.df(_markerSize).Term = _rowIndex Then

@@ -12,27 +12,27 @@ Partial Friend NotInheritable Class ReportBuilder5
         _model.NP = _model.N - _model.P
         _model.NP1 = _model.N - _model.P - 1
 
-        _spacing = 0
-        _scale = 0
+        _dwDenominator = 0
+        _dwNumerator = 0
 
         If _model.N > 0 Then
             _rotation = 2 * _model.P / _model.N
             _gap = 2.5
-            _scaleFactor = 3 * _model.P / _model.N
-            _offset = 2 * Math.Sqrt((1 * _model.P) / _model.N)
+            _leverageCutoff = 3 * _model.P / _model.N
+            _dffitsCutoff = 2 * Math.Sqrt((1 * _model.P) / _model.N)
         Else
             ' Used when N is zero, so no division by zero occurs.
             _rotation = 100
             _gap = 100
-            _scaleFactor = 100
-            _offset = 100
+            _leverageCutoff = 100
+            _dffitsCutoff = 100
         End If
 
         _model.Press = 0
         _model.PressAbs = 0
         _model.SumAbsResid = 0
 
-        _rSquared = -1.7E+308
+        _previousResidual = -1.7E+308
 
         If _dataRows(230).Values(0) > 0 Then
 
@@ -183,18 +183,18 @@ Partial Friend NotInheritable Class ReportBuilder5
                     _model.PressAbs = _model.PressAbs + Math.Abs(_currentRow.Diag.PressResid)
                     _model.Press = _model.Press + _currentRow.Diag.PressResid ^ 2
 
-                    _spacing = _spacing + _currentRow.Diag.Residual ^ 2
+                    _dwDenominator = _dwDenominator + _currentRow.Diag.Residual ^ 2
 
-                    ' _rSquared holds the previous qualifying residual; it starts at the missing
+                    ' _previousResidual holds the previous qualifying residual; it starts at the missing
                     ' marker, so the first qualifying row adds to the denominator but not to the
                     ' differences.
-                    If _rSquared <> -1.7E+308 Then
+                    If _previousResidual <> -1.7E+308 Then
 
-                        _scale = _scale + (_currentRow.Diag.Residual - _rSquared) ^ 2
+                        _dwNumerator = _dwNumerator + (_currentRow.Diag.Residual - _previousResidual) ^ 2
 
                     End If
 
-                    _rSquared = _currentRow.Diag.Residual
+                    _previousResidual = _currentRow.Diag.Residual
 
                 End If
 
@@ -295,23 +295,23 @@ Partial Friend NotInheritable Class ReportBuilder5
 
                             Case 16
 
-                                For _colorIndex = _model.Mdl.NoInt To _model.NAX
+                                For _xIndex = _model.Mdl.NoInt To _model.NAX
 
-                                    _markerSize = _model.i(_colorIndex)
+                                    _markerSize = _model.i(_xIndex)
 
                                     ' The column offset subtracts NoInt, so the first term written
                                     ' always lands in FCol.
-                                    CellWriter.WriteNumber(_currentRow.Diag.DFBet(_markerSize), _sectionCount2, _model.S.SV(_rowIndex).FCol + _colorIndex - _model.Mdl.NoInt)
+                                    CellWriter.WriteNumber(_currentRow.Diag.DFBet(_markerSize), _sectionCount2, _model.S.SV(_rowIndex).FCol + _xIndex - _model.Mdl.NoInt)
 
-                                Next _colorIndex
+                                Next _xIndex
 
                             Case 19
 
-                                For _colorIndex = 1 To _model.NAX
-                                    _markerSize = _model.i(_colorIndex)
-                                    CellWriter.WriteNumber(_currentRow.Observation.Xd(_markerSize), _sectionCount2, _model.S.SV(_rowIndex).FCol + _colorIndex - 1)
+                                For _xIndex = 1 To _model.NAX
+                                    _markerSize = _model.i(_xIndex)
+                                    CellWriter.WriteNumber(_currentRow.Observation.Xd(_markerSize), _sectionCount2, _model.S.SV(_rowIndex).FCol + _xIndex - 1)
 
-                                Next _colorIndex
+                                Next _xIndex
 
                         End Select
 
@@ -429,9 +429,9 @@ Partial Friend NotInheritable Class ReportBuilder5
 
         ' Durbin-Watson is squared successive differences over squared residuals; residuals 1, -1,
         ' 2 give (4 + 9) / 6, about 2.17.
-        If Math.Abs(_spacing) > ReportSettings.Epsilon Then
+        If Math.Abs(_dwDenominator) > ReportSettings.Epsilon Then
 
-            _model.DW.DW = _scale / _spacing
+            _model.DW.DW = _dwNumerator / _dwDenominator
 
         Else
 

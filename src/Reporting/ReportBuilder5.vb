@@ -10,7 +10,7 @@ Friend NotInheritable Partial Class ReportBuilder5
     Private _itemCount As Integer    'number of data values (sample size)
     Private _currentColumn As Integer    'number of independent variables
     Private _columnCount As Integer  'number of X's in regression
-    Private _scaleFactor As Double 'variance of Y, used in R-Square calcs
+    Private _leverageCutoff As Double 'variance of Y, used in R-Square calcs
     Private _sectionNumber As Integer  'the number of rows in the X matrix
     Private _endIndex As Integer  'the number of columns in the X matrix
     ''' <summary>
@@ -37,7 +37,7 @@ Friend NotInheritable Partial Class ReportBuilder5
     ''' can then change only its second dimension.
     ''' </summary>
     Private _valueGrid(,) As Double
-    Private _offset As Double
+    Private _dffitsCutoff As Double
     Private _precision As Integer
     Private _adjustedAlpha As Double
     Private _rightMargin As Double
@@ -64,7 +64,7 @@ Friend NotInheritable Partial Class ReportBuilder5
     Private _fontSize As Integer
     Private _lineWidth As Integer
     Private _markerSize As Integer
-    Private _colorIndex As Integer
+    Private _xIndex As Integer
     Private _alphaIndex As Integer
     Private _pageCount As Integer
     Private _sectionCount2 As Integer  'case number for leverage plots
@@ -118,7 +118,7 @@ Friend NotInheritable Partial Class ReportBuilder5
     'StoreFrm pointers
     Private _regression As ClusterModel.RegressionType
     Private _correlation As Double
-    Private _rSquared As Double
+    Private _previousResidual As Double
     Private _rSquaredChange As Double
     Private _columnHeaders() As String 'on form
     Private _rowHeaders() As String 'variable title for error message
@@ -128,10 +128,10 @@ Friend NotInheritable Partial Class ReportBuilder5
     Private _rulers() As ReportTypes.RulerType
     Private _activeSection As Integer
     Private _highlightIndices() As Integer
-    Private _spacing As Double
+    Private _dwDenominator As Double
     Private _sectionCount As Integer 'form index
     Private _sectionLists() As ReportTypes.SectionListType
-    Private _scale As Double 'stores the x value for later dia calcs
+    Private _dwNumerator As Double 'stores the x value for later dia calcs
     Private _scatterPlots() As ScatterPlots.ScatterPlotType 'crit value plot ptr
     Private _footer As String 'residual selection flag
     Private _plotBuilder As ReportTypes.ScatPlotMakeType
