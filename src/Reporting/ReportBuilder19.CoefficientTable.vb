@@ -95,7 +95,7 @@ Partial Friend NotInheritable Class ReportBuilder19
                     _analysisData.ZMultiplier * _
                         _standardError
 
-            _effectSize = _
+            _upperLog = _
                 _model.B(_rowIndex2) + _
                     _analysisData.ZMultiplier * _
                         _standardError
@@ -107,13 +107,13 @@ Partial Friend NotInheritable Class ReportBuilder19
                                 _formatStrings(1))
             _rowValues(4) = _
                 ValueFormatter.FormatValue( _
-                            _effectSize, _
+                            _upperLog, _
                                 _formatStrings(1))
 
             pValue = _
                     1.0 - NormalDistribution.NormalCdf( _
                     ((_model.B(_rowIndex2) - _
-                        Math.Log(_kappaValue)) / _standardError))
+                        Math.Log(_hypothesizedRatio)) / _standardError))
 
             If _model.B(_rowIndex2) < _
                       _logCap Then
@@ -130,11 +130,11 @@ Partial Friend NotInheritable Class ReportBuilder19
                 _lowerRatio = 10000.0
             End If
 
-            If _effectSize < _logCap Then
-                _stepSize = _
-                            Math.Exp(_effectSize)
+            If _upperLog < _logCap Then
+                _upperRatio = _
+                            Math.Exp(_upperLog)
             Else
-                _stepSize = 10000.0
+                _upperRatio = 10000.0
             End If
 
             ' The exact 10000.0 marker selects the fixed capped text in place of a formatted
@@ -159,13 +159,13 @@ Partial Friend NotInheritable Class ReportBuilder19
                                     _formatStrings(7))
             End If
 
-            If _stepSize = 10000.0 Then
+            If _upperRatio = 10000.0 Then
                 _rowValues(7) = _
                             StringTable.GetString(951562)
             Else
                 _rowValues(7) = _
                     ValueFormatter.FormatValue( _
-                                _stepSize, _
+                                _upperRatio, _
                                     _formatStrings(7))
             End If
 

@@ -251,7 +251,7 @@ Partial Friend NotInheritable Class ReportBuilder19
         If _rowIndex > 0 Then
             PlotType.NumRows = _rowIndex
             PlotType.OutMsg = StringTable.GetString(935682)
-            PlotWriter2.WritePlot(PlotType, PlotPts, _nodeLimit, _columnHeaders,
+            PlotWriter2.WritePlot(PlotType, PlotPts, _pictureCount, _columnHeaders,
                 _chartItems(GrpNum).Labels(0), _notesPanel)
         End If
     End Sub

@@ -5,7 +5,7 @@ Partial Friend NotInheritable Class ReportBuilder19
 		_blankText = ""
 
 		'Allocate memory for the arrays
-		ReDim _rowValues2(_dataOffset)
+		ReDim _rowValues2(_maxVarNo)
 		ReDim _columnWidths(_analysisData.NumSelectedVars)
 
 		'Load in the covariate numbers.
@@ -19,7 +19,7 @@ Partial Friend NotInheritable Class ReportBuilder19
 		ReDim _analysisData.Model.Cat(_analysisData.NumCats)
 		' One slot per data row is the most that can be used; unused slots are trimmed after the
 		' loop.
-		ReDim _regData(_colorIndex)
+		ReDim _regData(_dataRowCount)
 		_analysisData.NumUsedRows = 0
 		_analysisData.Nt.Total = 0
 		_analysisData.SumMissingWeights = 0
@@ -41,7 +41,7 @@ Partial Friend NotInheritable Class ReportBuilder19
 		_analysisData.MinCensoredStartTime = 1.7E+308
 
 		'Read through each data row marking missing values.
-		For _currentRow = 1 To _colorIndex
+		For _currentRow = 1 To _dataRowCount
 			' Every 20th row yields to the UI and posts the row number to the notes panel, so long
 			' loops stay responsive without redrawing on every row.
 			If _currentRow Mod 20 = 0 Then
@@ -99,10 +99,10 @@ Partial Friend NotInheritable Class ReportBuilder19
 
 				'Load the entry time.
 				If _analysisData.EntryTimeColumn > 0 Then
-					_axisOffset = CDbl(_rowValues2(_analysisData.EntryTimeColumn))
-					If _axisOffset < 0.0 Then _axisOffset = 0.0
+					_startTime = CDbl(_rowValues2(_analysisData.EntryTimeColumn))
+					If _startTime < 0.0 Then _startTime = 0.0
 				Else
-					_axisOffset = 0.0
+					_startTime = 0.0
 				End If
 
 				'Save row.
@@ -119,7 +119,7 @@ Partial Friend NotInheritable Class ReportBuilder19
 							.Time = 0.0
 							.Censor = -1
 						End If
-						.Time0 = _axisOffset
+						.Time0 = _startTime
 						' Keeps Time0 <= Time; an entry of 5 with an observed time of 3 becomes 3.
 						If .Time < .Time0 Then .Time0 = .Time
 						ReDim .X(_analysisData.NumGAs)
@@ -133,8 +133,8 @@ Partial Friend NotInheritable Class ReportBuilder19
 						End If
 						If _analysisData.NumCats > 0 Then
 							For _factorIndex = 1 To _analysisData.NumCats
-								_plotWidth = _factorIndex + _analysisData.NumGAs
-								With _analysisData.Model.Vars(_plotWidth)
+								_factorVarIndex = _factorIndex + _analysisData.NumGAs
+								With _analysisData.Model.Vars(_factorVarIndex)
 									' Nt.Total and NumUsedRows rise together, so this is the
 									' current row. CI receives the level index of the value within
 									' this factor's list of values seen so far.
@@ -211,8 +211,8 @@ Partial Friend NotInheritable Class ReportBuilder19
 					_analysisData.Model.Cat(_rowIndex2).CIS, _analysisData.Model.Vars(_catVarIndex).Var)
 				_analysisData.Model.Vars(_catVarIndex).NumLevels = _analysisData.Model.Cat(_rowIndex2).NumC
 			Next _rowIndex2
-			For _pageCount = 1 To _analysisData.NumUsedRows
-				With _regData(_pageCount)
+			For _recordIndex = 1 To _analysisData.NumUsedRows
+				With _regData(_recordIndex)
 					For _rowIndex2 = 1 To _analysisData.NumCats
 						' Rewrites each row's level index through the CIS table built by
 						' TabulateCategories. This must run after tabulation and before category
@@ -220,7 +220,7 @@ Partial Friend NotInheritable Class ReportBuilder19
 						.CI(_rowIndex2) = _analysisData.Model.Cat(_rowIndex2).CIS(.CI(_rowIndex2))
 					Next _rowIndex2
 				End With
-			Next _pageCount
+			Next _recordIndex
 
 			ModelBuilder2.SetCategoryCoding(1, _analysisData.NumGAs, _analysisData.NumCats, _analysisData.NumVarsInModel, _catType, _analysisData.Model)
 		End If

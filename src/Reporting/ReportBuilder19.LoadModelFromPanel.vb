@@ -9,7 +9,7 @@ Partial Friend NotInheritable Class ReportBuilder19
     Friend Sub LoadModelFromPanel(ByRef procedureId As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
         Dim modelText As String
         Dim j As Integer
-        _tableRows = procedureId
+        _procedureId = procedureId
         _chartItems = cells
         _notesPanel = panel
         ReportPrinter.InitializeRuler(_headerType.TitleRuler)
@@ -26,7 +26,7 @@ Partial Friend NotInheritable Class ReportBuilder19
         ' LeaveRtn; failed checks use GoTo ShowMessage instead.
         On Error GoTo ErrHandler
 
-        Call ValueTools.LoadCategoryNames(_tableRows, _categoryNames)
+        Call ValueTools.LoadCategoryNames(_procedureId, _categoryNames)
 
         'Get Info from spreadsheet
 
@@ -143,9 +143,9 @@ Partial Friend NotInheritable Class ReportBuilder19
         End If
 
         'Get StrucPs
-        _tiesCount = 13
-        ReDim _formatStrings(_tiesCount)
-        For _rowIndex2 = 1 To _tiesCount
+        _formatCount = 13
+        ReDim _formatStrings(_formatCount)
+        For _rowIndex2 = 1 To _formatCount
            ' The string is read as 13 fields of three characters. Field n starts at character 1 +
            ' (n - 1) * 3, so field 2 covers characters 4 to 6. A field whose value is not positive
            ' leaves that format string unset.
@@ -167,16 +167,16 @@ Partial Friend NotInheritable Class ReportBuilder19
               End Select
            End If
         Next
-        MathHelper.ReadAlpha(_chartItems(205).Values(0), _analysisData.Alpha, _marginTop)
-        MathHelper.ReadAlpha(_chartItems(209).Values(0), _analysisData.Alpha2, _marginTop)
+        MathHelper.ReadAlpha(_chartItems(205).Values(0), _analysisData.Alpha, _parseStatus)
+        MathHelper.ReadAlpha(_chartItems(209).Values(0), _analysisData.Alpha2, _parseStatus)
 
         'Get C.I. Lengths
 
-        _sigmaValue = _analysisData.Alpha * 2
+        _twoSidedAlpha = _analysisData.Alpha * 2
 
-        _thetaValue = Math.Abs(NormalDistribution.ComputeNormalQuantile(_sigmaValue / 2))
+        _criticalZ = Math.Abs(NormalDistribution.ComputeNormalQuantile(_twoSidedAlpha / 2))
 
-        _hypothesisLabel = ValueFormatter.FormatValue((1 - _sigmaValue) * 100, StringTable.GetString(118566))
+        _hypothesisLabel = ValueFormatter.FormatValue((1 - _twoSidedAlpha) * 100, StringTable.GetString(118566))
 
         _analysisData.ZValue = Math.Abs(NormalDistribution.ComputeNormalQuantile(_analysisData.Alpha / 2))
 
@@ -191,8 +191,8 @@ Partial Friend NotInheritable Class ReportBuilder19
 
         'Get Inverse or Difference test value
 
-        Select Case _tableRows
-           ' _tableRows holds procedureId. For 421 and 422, cell 94 picks the direction and cell
+        Select Case _procedureId
+           ' _procedureId holds procedureId. For 421 and 422, cell 94 picks the direction and cell
            ' 95 the value compared with 1, and the two procedures reject opposite sides. If cell
            ' 94 is neither 0 nor 1, the direction keeps the field's earlier value.
            Case 421
@@ -202,16 +202,16 @@ Partial Friend NotInheritable Class ReportBuilder19
                  Case 1
                     _alternativeHypothesis = FENBEFEN.Enums._AlternativeHypo.LessThan
               End Select
-              _kappaValue = MathHelper.ReadDouble(_chartItems(95).Values(0))
+              _hypothesizedRatio = MathHelper.ReadDouble(_chartItems(95).Values(0))
               Select Case _alternativeHypothesis
                  Case FENBEFEN.Enums._AlternativeHypo.LessThan
                     ' With LessThan, 421 rejects values below 1, so 0.8 stops here.
-                    If _kappaValue < 1 Then
+                    If _hypothesizedRatio < 1 Then
                        _analysisData.ErrorMessage = StringTable.GetString(960407)
                        GoTo ShowMessage
                     End If
                  Case FENBEFEN.Enums._AlternativeHypo.GreaterThan
-                    If _kappaValue > 1 Then
+                    If _hypothesizedRatio > 1 Then
                        _analysisData.ErrorMessage = StringTable.GetString(960537)
                        GoTo ShowMessage
                     End If
@@ -223,32 +223,32 @@ Partial Friend NotInheritable Class ReportBuilder19
                  Case 1
                     _alternativeHypothesis = FENBEFEN.Enums._AlternativeHypo.LessThan
               End Select
-              _kappaValue = MathHelper.ReadDouble(_chartItems(95).Values(0))
+              _hypothesizedRatio = MathHelper.ReadDouble(_chartItems(95).Values(0))
               Select Case _alternativeHypothesis
                  Case FENBEFEN.Enums._AlternativeHypo.LessThan
-                    If _kappaValue > 1 Then
+                    If _hypothesizedRatio > 1 Then
                        _analysisData.ErrorMessage = StringTable.GetString(960660)
                        GoTo ShowMessage
                     End If
                  Case FENBEFEN.Enums._AlternativeHypo.GreaterThan
-                    If _kappaValue < 1 Then
+                    If _hypothesizedRatio < 1 Then
                        _analysisData.ErrorMessage = StringTable.GetString(960775)
                        GoTo ShowMessage
                     End If
               End Select
            Case 423
-              _betaValue = MathHelper.ReadDouble(_chartItems(94).Values(0))
-              _deltaValue = MathHelper.ReadDouble(_chartItems(95).Values(0))
+              _upperRatioBound = MathHelper.ReadDouble(_chartItems(94).Values(0))
+              _lowerRatioBound = MathHelper.ReadDouble(_chartItems(95).Values(0))
               ' Cell 94 must be strictly greater than cell 95; equal values such as 2 and 2 are
               ' rejected.
-              If _betaValue <= _deltaValue Then
+              If _upperRatioBound <= _lowerRatioBound Then
                  _analysisData.ErrorMessage = StringTable.GetString(960896)
                  GoTo ShowMessage
               End If
         End Select
 
         'Get Predictor Variables
-        _printCopies = _chartItems(14).Values(0)
+        _nameOption = _chartItems(14).Values(0)
         _tableColumns = _chartItems(91).Values(0)
 
         If Trim(_chartItems(90).Values(0)) <> "" Then _
@@ -335,7 +335,7 @@ Partial Friend NotInheritable Class ReportBuilder19
         _analysisData.DepIndex = _catVarIndex
         _analysisData.DepVarNo = _
            _primaryFactors(1).Var.VarNo
-        _analysisData.DepLabel = ColumnWriter.FormatFactor(_primaryFactors(1), _printCopies, 0)
+        _analysisData.DepLabel = ColumnWriter.FormatFactor(_primaryFactors(1), _nameOption, 0)
 
         Call CellWriter.ReadVariables(_chartItems(2).Values(0), 0, 0, _dashStyle, _primaryFactors)
         If _dashStyle > 0 Then
@@ -349,7 +349,7 @@ Partial Friend NotInheritable Class ReportBuilder19
            _analysisData.FreqVarNo = _
               _primaryFactors(1).Var.VarNo
            _analysisData.FreqLabel = _
-              ColumnWriter.FormatFactor(_primaryFactors(1), _printCopies, 0)
+              ColumnWriter.FormatFactor(_primaryFactors(1), _nameOption, 0)
         Else
            _analysisData.FreqIndex = 0
            _analysisData.FreqVarNo = 0
@@ -368,7 +368,7 @@ Partial Friend NotInheritable Class ReportBuilder19
               _primaryFactors(1).Var.VarNo
 
            _analysisData.CensorLabel = _
-              ColumnWriter.FormatFactor(_primaryFactors(1), _printCopies, 0)
+              ColumnWriter.FormatFactor(_primaryFactors(1), _nameOption, 0)
            CellWriter.InitializeFactor(_analysisData.Model.Vars(_catVarIndex))
 
            ' These codes are read only when a censor variable is chosen; otherwise they keep their
@@ -393,7 +393,7 @@ Partial Friend NotInheritable Class ReportBuilder19
               _primaryFactors(1).Var.VarNo
 
            _analysisData.GroupLabel = _
-              ColumnWriter.FormatFactor(_primaryFactors(1), _printCopies, 0)
+              ColumnWriter.FormatFactor(_primaryFactors(1), _nameOption, 0)
         Else
            _analysisData.GroupIndex = 0
            _analysisData.GroupVarNo = 0
@@ -408,14 +408,14 @@ Partial Friend NotInheritable Class ReportBuilder19
         _analysisData.Model.VLab(0) = StringTable.GetString(387269)
 
         ReDim _argValues(_analysisData.NumVars)
-        _dataOffset = 0
+        _maxVarNo = 0
         For _rowIndex2 = 1 To _analysisData.NumVars
            _analysisData.Model.VLab(_rowIndex2) = _
-              ColumnWriter.FormatFactor(_analysisData.Model.Vars(_rowIndex2), _printCopies, 0)
+              ColumnWriter.FormatFactor(_analysisData.Model.Vars(_rowIndex2), _nameOption, 0)
            _argValues(_rowIndex2) = _
               _analysisData.Model.Vars(_rowIndex2).Var.Clone
-           If _dataOffset < _analysisData.Model.Vars(_rowIndex2).Var.VarNo _
-              Then _dataOffset = _
+           If _maxVarNo < _analysisData.Model.Vars(_rowIndex2).Var.VarNo _
+              Then _maxVarNo = _
                  _analysisData.Model.Vars(_rowIndex2).Var.VarNo
         Next
 
@@ -466,15 +466,15 @@ Partial Friend NotInheritable Class ReportBuilder19
         'Check that there are sufficient levels of nominal to run test
 
         _recordCount2 = CellWriter.GetCount()
-        ' _colorIndex keeps the largest observation count over the model variables: counts 1, 3
+        ' _dataRowCount keeps the largest observation count over the model variables: counts 1, 3
         ' and 0 give 3 and pass, while no count above 1 stops the analysis.
-        _colorIndex = 0
+        _dataRowCount = 0
         For _rowIndex2 = 1 To _analysisData.NumVars
            _recordCount = CellWriter.CountObservations(_analysisData.Model.Vars(_rowIndex2).Var.VarNo, _recordCount2)
-           If _recordCount > _colorIndex Then _colorIndex = _recordCount
+           If _recordCount > _dataRowCount Then _dataRowCount = _recordCount
         Next
 
-        If _colorIndex < 2 Then
+        If _dataRowCount < 2 Then
            _analysisData.ErrorMessage = StringTable.GetString(940610)
            GoTo ShowMessage
         End If
@@ -571,8 +571,8 @@ Partial Friend NotInheritable Class ReportBuilder19
 
         If _chartItems(28).Values(0) <> 0 Then BuildHazardPages()
 
-        ' Settings are resolved below only when _nodeLimit is positive after the plot calls.
-        _nodeLimit = 0
+        ' Settings are resolved below only when _pictureCount is positive after the plot calls.
+        _pictureCount = 0
         If _chartItems(32).Values(0) <> 0 Then WriteEachColumn(1, 68, 69, 14)
         If _chartItems(33).Values(0) <> 0 Then WriteEachColumn(2, 84, 85, 14)
         If _chartItems(35).Values(0) <> 0 Then WriteEachColumn(3, 88, 89, 14)
@@ -581,9 +581,9 @@ Partial Friend NotInheritable Class ReportBuilder19
         If _chartItems(16).Values(0) <> 0 Then BuildPlotData(0, 6, 114, 115, 14)
         If _chartItems(48).Values(0) <> 0 Then BuildPlotData(0, 7, 64, 65, 14)
 
-        If _nodeLimit > 0 Then
+        If _pictureCount > 0 Then
            _headerType.FirstSectionTitle = 1
-           ReportPrinter.WritePictureSection(_nodeLimit, _categoryNames(13), 13, 13, 3, _columnHeaders, _activeSections, _categoryNames, _rulers, _sections, _headerType)
+           ReportPrinter.WritePictureSection(_pictureCount, _categoryNames(13), 13, 13, 3, _columnHeaders, _activeSections, _categoryNames, _rulers, _sections, _headerType)
         End If
 
         ReportPrinter.ReserveSectionSlots(_exportFormat, _activeSections, _sections, _categoryNames)

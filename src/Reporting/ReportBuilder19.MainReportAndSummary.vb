@@ -13,7 +13,7 @@ Namespace Reporting
 
             ReportPrinter.AddSectionEntry(6, 6, _activeSections, _sections)
 
-            _maxX = 0.0#
+            _previousRSquared = 0.0#
 
             _headerType.FirstSectionTitle = 1
 
@@ -45,7 +45,7 @@ Namespace Reporting
 
                     _rowValues(3) = ValueFormatter.FormatValue(_analysisData.BaseLogLike, _formatStrings(6))
 
-                    _currentWeight = 0.0#
+                    _rSquared = 0.0#
 
                     _rowValues(2) = _rowIndex2
 
@@ -60,19 +60,19 @@ Namespace Reporting
                         ' and LogLike = -90, this is 1 - exp(-0.2), about 0.181. It is computed
                         ' only when the step beats the base log-likelihood, so the value stays in
                         ' [0, 1).
-                        _currentWeight = 1.0# - Math.Exp(2.0# / (_analysisData.NumRows + _analysisData.NumEvents) * (_analysisData.BaseLogLike - _poissonSummaries(_rowIndex2).LogLike))
+                        _rSquared = 1.0# - Math.Exp(2.0# / (_analysisData.NumRows + _analysisData.NumEvents) * (_analysisData.BaseLogLike - _poissonSummaries(_rowIndex2).LogLike))
                     Else
-                        _currentWeight = 0.0#
+                        _rSquared = 0.0#
                     End If
 
                 End If
 
-                _rowValues(4) = ValueFormatter.FormatValue(_currentWeight, _formatStrings(13))
-                ' The change column subtracts the previous row's value held in _maxX. _maxX must
+                _rowValues(4) = ValueFormatter.FormatValue(_rSquared, _formatStrings(13))
+                ' The change column subtracts the previous row's value held in _previousRSquared. _previousRSquared must
                 ' be reset to zero before the loop so that the first row's change is measured from
                 ' zero.
-                _rowValues(5) = ValueFormatter.FormatValue(_currentWeight - _maxX, _formatStrings(13))
-                _maxX = _currentWeight
+                _rowValues(5) = ValueFormatter.FormatValue(_rSquared - _previousRSquared, _formatStrings(13))
+                _previousRSquared = _rSquared
                 Call ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _headerType)
 
                 ' Resetting the line count makes the next row reprint the title block and column
@@ -91,22 +91,22 @@ Namespace Reporting
 
         Private Sub BuildSummary()
 
-            _outputFileName = ""
+            _modelEquation = ""
 
             For _rowIndex2 = 1 To _model.NumActiveXs
 
                 ' The first term gets no joining text. If there are no active variables, the
                 ' equation stays empty.
-                If Len(_outputFileName) = 0 Then
-                    _outputFileName = Trim(CStr(_model.B(_rowIndex2))) & StringTable.GetString(193246) & _analysisData.DataSet.df(_model.XDNum(_rowIndex2)).Label
+                If Len(_modelEquation) = 0 Then
+                    _modelEquation = Trim(CStr(_model.B(_rowIndex2))) & StringTable.GetString(193246) & _analysisData.DataSet.df(_model.XDNum(_rowIndex2)).Label
                 Else
                     ' An extra string is added only for non-negative coefficients, because CStr of
                     ' a negative value already starts with a minus sign.
                     If _model.B(_rowIndex2) >= 0.0# Then
-                        _outputFileName = _outputFileName & StringTable.GetString(959485)
+                        _modelEquation = _modelEquation & StringTable.GetString(959485)
                     End If
 
-                    _outputFileName = _outputFileName & StringTable.GetString(50054) & Trim(CStr(_model.B(_rowIndex2))) & StringTable.GetString(193246) & _analysisData.DataSet.df(_model.XDNum(_rowIndex2)).Label
+                    _modelEquation = _modelEquation & StringTable.GetString(50054) & Trim(CStr(_model.B(_rowIndex2))) & StringTable.GetString(193246) & _analysisData.DataSet.df(_model.XDNum(_rowIndex2)).Label
                 End If
             Next
 
@@ -123,9 +123,9 @@ Namespace Reporting
             Call ReportPrinter.WriteBlankLine(_headerType)
             Call ReportPrinter.ApplyFormatting(_headerType, 0, 0)
 
-            ' _outputFileName is reused as the equation buffer here.
-            _outputFileName = StringTable.GetString(959490) & _outputFileName & StringTable.GetString(561758)
-            Call ReportPrinter.WriteCells(_outputFileName, 0, _headerType)
+            ' _modelEquation is reused as the equation buffer here.
+            _modelEquation = StringTable.GetString(959490) & _modelEquation & StringTable.GetString(561758)
+            Call ReportPrinter.WriteCells(_modelEquation, 0, _headerType)
             Call ReportPrinter.WriteBlankLine(_headerType)
             Call ReportPrinter.WriteCells(StringTable.GetString(959501), 0, _headerType)
             Call ReportPrinter.WriteCells(StringTable.GetString(959542), 0, _headerType)
@@ -134,7 +134,7 @@ Namespace Reporting
 
             Call ReportPrinter.WriteSectionBreaks(_headerType)
 
-            _outputFileName = ""
+            _modelEquation = ""
 
         End Sub
 

@@ -48,7 +48,7 @@ Namespace Reporting
                 solvingText = StringTable.GetString(961576) & _analysisData.DataSet.df(1).NameVars(1) & StringTable.GetString(231553) & ValueFormatter.Quote(CStr(_analysisData.DataSet.Cat(1).C(1)), False) & StringTable.GetString(961591) & _analysisData.DataSet.df(1).NameVars(1) & StringTable.GetString(231553) & ValueFormatter.Quote(CStr(_analysisData.DataSet.Cat(1).C(2)), False) & StringTable.GetString(36888)
             End If
 
-            Select Case _tableRows
+            Select Case _procedureId
                 Case 421
                     ReportPrinter.WriteSectionTitle(StringTable.GetString(662225), 0, _headerType)
                     ReportPrinter.ApplyFormatting(_headerType, 0, 0)
@@ -67,12 +67,12 @@ Namespace Reporting
                     Select Case _alternativeHypothesis
                         Case FENBEFEN.Enums._AlternativeHypo.GreaterThan
                             ReportPrinter.WriteCells(StringTable.GetString(961761), 0, _headerType)
-                            ReportPrinter.WriteCells(StringTable.GetString(961812) & Format(_kappaValue, ""), 0, _headerType)
-                            nullText = StringTable.GetString(961879) & Format(_kappaValue, "")
+                            ReportPrinter.WriteCells(StringTable.GetString(961812) & Format(_hypothesizedRatio, ""), 0, _headerType)
+                            nullText = StringTable.GetString(961879) & Format(_hypothesizedRatio, "")
                         Case FENBEFEN.Enums._AlternativeHypo.LessThan
                             ReportPrinter.WriteCells(StringTable.GetString(961890), 0, _headerType)
-                            ReportPrinter.WriteCells(StringTable.GetString(961939) & Format(_kappaValue, ""), 0, _headerType)
-                            nullText = StringTable.GetString(962006) & Format(_kappaValue, "")
+                            ReportPrinter.WriteCells(StringTable.GetString(961939) & Format(_hypothesizedRatio, ""), 0, _headerType)
+                            nullText = StringTable.GetString(962006) & Format(_hypothesizedRatio, "")
                     End Select
                     testLabel = StringTable.GetString(962017)
 
@@ -91,12 +91,12 @@ Namespace Reporting
                     Select Case _alternativeHypothesis
                         Case FENBEFEN.Enums._AlternativeHypo.GreaterThan
                             ReportPrinter.WriteCells(StringTable.GetString(961761), 0, _headerType)
-                            ReportPrinter.WriteCells(StringTable.GetString(962204) & Format(_kappaValue, ""), 0, _headerType)
-                            nullText = StringTable.GetString(961879) & Format(_kappaValue, "")
+                            ReportPrinter.WriteCells(StringTable.GetString(962204) & Format(_hypothesizedRatio, ""), 0, _headerType)
+                            nullText = StringTable.GetString(961879) & Format(_hypothesizedRatio, "")
                         Case FENBEFEN.Enums._AlternativeHypo.LessThan
                             ReportPrinter.WriteCells(StringTable.GetString(961890), 0, _headerType)
-                            ReportPrinter.WriteCells(StringTable.GetString(962263) & Format(_kappaValue, ""), 0, _headerType)
-                            nullText = StringTable.GetString(962006) & Format(_kappaValue, "")
+                            ReportPrinter.WriteCells(StringTable.GetString(962263) & Format(_hypothesizedRatio, ""), 0, _headerType)
+                            nullText = StringTable.GetString(962006) & Format(_hypothesizedRatio, "")
                     End Select
                     testLabel = StringTable.GetString(962322)
 
@@ -114,7 +114,7 @@ Namespace Reporting
                     End If
                     ' The equivalence bounds are printed in the same order that the result rows
                     ' later test them: delta first, then beta.
-                    ReportPrinter.WriteCells(StringTable.GetString(962518) & Format(_deltaValue, "") & StringTable.GetString(962567) & Format(_betaValue, ""), 0, _headerType)
+                    ReportPrinter.WriteCells(StringTable.GetString(962518) & Format(_lowerRatioBound, "") & StringTable.GetString(962567) & Format(_upperRatioBound, ""), 0, _headerType)
                     testLabel = StringTable.GetString(796544)
             End Select
 
@@ -123,7 +123,7 @@ Namespace Reporting
 
             ' The equivalence table has eight columns, with a leading column naming each test. The
             ' one-sided tables use seven, so every header row here carries one extra leading cell.
-            If _tableRows = 423 Then
+            If _procedureId = 423 Then
                 ReportPrinter.SetRulerSevenTabStops(ruler, 8, 0.5, 1.7, 3.4, 4.2, 5, 5.8, 6.5, 6.7, 0, 0, 1, 1, 1, 1, 1, 0)
                 ReportPrinter.ApplyTabStops(ruler, _headerType)
 
@@ -140,21 +140,21 @@ Namespace Reporting
                 ' NaN. The diagonal element at _rowIndex2 is the variance of the same coefficient
                 ' that B supplies.
                 _standardError = Math.Sqrt(Math.Abs(_model.Var(_rowIndex2, _rowIndex2)))
-                ' These are the confidence limits on the log scale, B minus and plus _thetaValue
+                ' These are the confidence limits on the log scale, B minus and plus _criticalZ
                 ' standard errors, which are exponentiated next. For example, B = 0.5, SE = 0.2
                 ' and theta = 1.96 give log limits 0.108 and 0.892. Those become ratio limits 1.11
                 ' and 2.44 around an estimate of 1.65.
-                _lowerLog = _model.B(_rowIndex2) - _thetaValue * _standardError
-                _effectSize = _model.B(_rowIndex2) + _thetaValue * _standardError
+                _lowerLog = _model.B(_rowIndex2) - _criticalZ * _standardError
+                _upperLog = _model.B(_rowIndex2) + _criticalZ * _standardError
                 If _lowerLog < _logCap Then
                     _lowerRatio = Math.Exp(_lowerLog)
                 Else
                     _lowerRatio = 10000
                 End If
-                If _effectSize < _logCap Then
-                    _stepSize = Math.Exp(_effectSize)
+                If _upperLog < _logCap Then
+                    _upperRatio = Math.Exp(_upperLog)
                 Else
-                    _stepSize = 10000
+                    _upperRatio = 10000
                 End If
 
                 If _standardError > 0 Then
@@ -162,19 +162,19 @@ Namespace Reporting
                     ' the lower bound delta, the p-value is the upper tail 1 - Φ(z). Against the
                     ' upper bound beta, it is the lower tail Φ(z). Both bounds must be positive
                     ' for Math.Log to return a finite value.
-                    _lambdaValue = (_model.B(_rowIndex2) - Math.Log(_deltaValue)) / _standardError
-                    _omegaValue = (_model.B(_rowIndex2) - Math.Log(_betaValue)) / _standardError
-                    _gammaValue = 1 - NormalDistribution.NormalCdf(_lambdaValue)
-                    _rhoValue = NormalDistribution.NormalCdf(_omegaValue)
+                    _lowerZ = (_model.B(_rowIndex2) - Math.Log(_lowerRatioBound)) / _standardError
+                    _upperZ = (_model.B(_rowIndex2) - Math.Log(_upperRatioBound)) / _standardError
+                    _lowerPValue = 1 - NormalDistribution.NormalCdf(_lowerZ)
+                    _upperPValue = NormalDistribution.NormalCdf(_upperZ)
                 Else
                     ' This value marks the statistics as not computable. The branch runs when the
                     ' standard error is zero or NaN, because Math.Sqrt of Math.Abs is never
                     ' negative. Later cells test for this exact literal and print blanks, so the
                     ' value assigned here and the value tested there must stay identical.
-                    _lambdaValue = -1.7E+308
-                    _gammaValue = -1.7E+308
-                    _omegaValue = -1.7E+308
-                    _rhoValue = -1.7E+308
+                    _lowerZ = -1.7E+308
+                    _lowerPValue = -1.7E+308
+                    _upperZ = -1.7E+308
+                    _upperPValue = -1.7E+308
                 End If
 
                 ReportPrinter.ApplyFormatting(_headerType, 0, 0)
@@ -195,24 +195,24 @@ Namespace Reporting
                 Else
                     _rowValues(4) = ValueFormatter.FormatValue(_lowerRatio, _formatStrings(7))
                 End If
-                If _stepSize = 10000 Then
+                If _upperRatio = 10000 Then
                     _rowValues(5) = StringTable.GetString(951562)
                 Else
-                    _rowValues(5) = ValueFormatter.FormatValue(_stepSize, _formatStrings(7))
+                    _rowValues(5) = ValueFormatter.FormatValue(_upperRatio, _formatStrings(7))
                 End If
 
                 _rowValues(1) = StringTable.GetString(962602)
-                _rowValues(2) = StringTable.GetString(961879) & Format(_deltaValue, "")
-                If _lambdaValue <> -1.7E+308 Then
-                    _rowValues(6) = ValueFormatter.FormatValue(_lambdaValue, _formatStrings(3))
+                _rowValues(2) = StringTable.GetString(961879) & Format(_lowerRatioBound, "")
+                If _lowerZ <> -1.7E+308 Then
+                    _rowValues(6) = ValueFormatter.FormatValue(_lowerZ, _formatStrings(3))
                 Else
                     _rowValues(6) = ""
                 End If
-                If _gammaValue <> -1.7E+308 Then
-                    _rowValues(7) = ValueFormatter.FormatValue(_gammaValue, _formatStrings(5))
+                If _lowerPValue <> -1.7E+308 Then
+                    _rowValues(7) = ValueFormatter.FormatValue(_lowerPValue, _formatStrings(5))
                     ' The rejection rule is a strict comparison. A p-value exactly equal to Alpha
                     ' gives the 199621 text, not the 199614 text.
-                    If _gammaValue < _analysisData.Alpha Then
+                    If _lowerPValue < _analysisData.Alpha Then
                         _rowValues(8) = StringTable.GetString(199614)
                     Else
                         _rowValues(8) = StringTable.GetString(199621)
@@ -224,15 +224,15 @@ Namespace Reporting
                 ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _rowValues(7), _columnGap, _rowValues(8), _columnGap, _headerType)
 
                 _rowValues(1) = StringTable.GetString(962631)
-                _rowValues(2) = StringTable.GetString(962006) & Format(_betaValue, "")
-                If _omegaValue <> -1.7E+308 Then
-                    _rowValues(6) = ValueFormatter.FormatValue(_omegaValue, _formatStrings(3))
+                _rowValues(2) = StringTable.GetString(962006) & Format(_upperRatioBound, "")
+                If _upperZ <> -1.7E+308 Then
+                    _rowValues(6) = ValueFormatter.FormatValue(_upperZ, _formatStrings(3))
                 Else
                     _rowValues(6) = ""
                 End If
-                If _rhoValue <> -1.7E+308 Then
-                    _rowValues(7) = ValueFormatter.FormatValue(_rhoValue, _formatStrings(5))
-                    If _rhoValue < _analysisData.Alpha Then
+                If _upperPValue <> -1.7E+308 Then
+                    _rowValues(7) = ValueFormatter.FormatValue(_upperPValue, _formatStrings(5))
+                    If _upperPValue < _analysisData.Alpha Then
                         _rowValues(8) = StringTable.GetString(199614)
                     Else
                         _rowValues(8) = StringTable.GetString(199621)
@@ -246,13 +246,13 @@ Namespace Reporting
                 ' The cell in the second column lists both bounds together, since this row covers
                 ' the two one-sided tests at once.
                 _rowValues(1) = StringTable.GetString(962660)
-                _rowValues(2) = Format(_deltaValue, "") & StringTable.GetString(962567) & Format(_betaValue, "")
+                _rowValues(2) = Format(_lowerRatioBound, "") & StringTable.GetString(962567) & Format(_upperRatioBound, "")
                 _rowValues(6) = ""
                 ' The combined row is written only when both one-sided p-values exist. Its
                 ' z-statistic cell is always left empty.
-                If Not (_gammaValue = -1.7E+308) And Not (_rhoValue = -1.7E+308) Then
-                    _rowValues(7) = ValueFormatter.FormatValue(MathHelper.Max(_gammaValue, _rhoValue), _formatStrings(5))
-                    If MathHelper.Max(_gammaValue, _rhoValue) < _analysisData.Alpha Then
+                If Not (_lowerPValue = -1.7E+308) And Not (_upperPValue = -1.7E+308) Then
+                    _rowValues(7) = ValueFormatter.FormatValue(MathHelper.Max(_lowerPValue, _upperPValue), _formatStrings(5))
+                    If MathHelper.Max(_lowerPValue, _upperPValue) < _analysisData.Alpha Then
                         _rowValues(8) = StringTable.GetString(199614)
                     Else
                         _rowValues(8) = StringTable.GetString(199621)
@@ -266,7 +266,7 @@ Namespace Reporting
                 ReportPrinter.SetRulerSixTabStops(ruler, 7, 0.5, 2.2, 3.2, 4.2, 5, 5.8, 6, 0, 1, 1, 1, 1, 1, 0)
                 ReportPrinter.ApplyTabStops(ruler, _headerType)
 
-                Select Case _tableRows
+                Select Case _procedureId
                     Case 421
                         ReportPrinter.WriteRow("", 0, StringTable.GetString(912726), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, "", 0, StringTable.GetString(960001), 0, StringTable.GetString(962683), 0, _headerType)
                         ReportPrinter.WriteRow(StringTable.GetString(797597), 0, StringTable.GetString(824648), 0, _hypothesisLabel & StringTable.GetString(912713), 0, _hypothesisLabel & StringTable.GetString(912713), 0, StringTable.GetString(960001), 0, StringTable.GetString(892861), 0, testLabel, 0, _headerType)
@@ -283,36 +283,36 @@ Namespace Reporting
                     _expValue = 10000
                 End If
                 _standardError = Math.Sqrt(Math.Abs(_model.Var(_rowIndex2, _rowIndex2)))
-                _lowerLog = _model.B(_rowIndex2) - _thetaValue * _standardError
-                _effectSize = _model.B(_rowIndex2) + _thetaValue * _standardError
+                _lowerLog = _model.B(_rowIndex2) - _criticalZ * _standardError
+                _upperLog = _model.B(_rowIndex2) + _criticalZ * _standardError
                 If _lowerLog < _logCap Then
                     _lowerRatio = Math.Exp(_lowerLog)
                 Else
                     _lowerRatio = 10000
                 End If
-                If _effectSize < _logCap Then
-                    _stepSize = Math.Exp(_effectSize)
+                If _upperLog < _logCap Then
+                    _upperRatio = Math.Exp(_upperLog)
                 Else
-                    _stepSize = 10000
+                    _upperRatio = 10000
                 End If
 
                 If _standardError > 0 Then
                     ' The z-statistic compares the log estimate with the log of the null ratio
-                    ' _kappaValue. For example, B = 0.5, SE = 0.2 and kappa = 1 give z = 2.5.
+                    ' _hypothesizedRatio. For example, B = 0.5, SE = 0.2 and kappa = 1 give z = 2.5.
                     ' GreaterThan then takes 1 - Φ(2.5) ≈ 0.0062, and LessThan takes Φ(2.5) ≈
                     ' 0.9938.
-                    _confidenceLevel = (_model.B(_rowIndex2) - Math.Log(_kappaValue)) / _standardError
-                    ' Only GreaterThan and LessThan assign _marginOfError, just as only they
+                    _zValue = (_model.B(_rowIndex2) - Math.Log(_hypothesizedRatio)) / _standardError
+                    ' Only GreaterThan and LessThan assign _ratioTestPValue, just as only they
                     ' assign nullText in the title block above.
                     Select Case _alternativeHypothesis
                         Case FENBEFEN.Enums._AlternativeHypo.GreaterThan
-                            _marginOfError = 1 - NormalDistribution.NormalCdf(_confidenceLevel)
+                            _ratioTestPValue = 1 - NormalDistribution.NormalCdf(_zValue)
                         Case FENBEFEN.Enums._AlternativeHypo.LessThan
-                            _marginOfError = NormalDistribution.NormalCdf(_confidenceLevel)
+                            _ratioTestPValue = NormalDistribution.NormalCdf(_zValue)
                     End Select
                 Else
-                    _confidenceLevel = -1.7E+308
-                    _marginOfError = -1.7E+308
+                    _zValue = -1.7E+308
+                    _ratioTestPValue = -1.7E+308
                 End If
 
                 ReportPrinter.ApplyFormatting(_headerType, 0, 0)
@@ -331,17 +331,17 @@ Namespace Reporting
                 Else
                     _rowValues(3) = ValueFormatter.FormatValue(_lowerRatio, _formatStrings(7))
                 End If
-                If _stepSize = 10000 Then
+                If _upperRatio = 10000 Then
                     _rowValues(4) = StringTable.GetString(951562)
                 Else
-                    _rowValues(4) = ValueFormatter.FormatValue(_stepSize, _formatStrings(7))
+                    _rowValues(4) = ValueFormatter.FormatValue(_upperRatio, _formatStrings(7))
                 End If
-                If _confidenceLevel <> -1.7E+308 Then
-                    _rowValues(5) = ValueFormatter.FormatValue(_confidenceLevel, _formatStrings(3))
+                If _zValue <> -1.7E+308 Then
+                    _rowValues(5) = ValueFormatter.FormatValue(_zValue, _formatStrings(3))
                 End If
-                If _marginOfError <> -1.7E+308 Then
-                    _rowValues(6) = ValueFormatter.FormatValue(_marginOfError, _formatStrings(5))
-                    If _marginOfError < _analysisData.Alpha Then
+                If _ratioTestPValue <> -1.7E+308 Then
+                    _rowValues(6) = ValueFormatter.FormatValue(_ratioTestPValue, _formatStrings(5))
+                    If _ratioTestPValue < _analysisData.Alpha Then
                         _rowValues(7) = StringTable.GetString(199614)
                     Else
                         _rowValues(7) = StringTable.GetString(199621)

@@ -45,7 +45,7 @@ Namespace Reporting
                         ' covariates end at index 8, which fills the 0 To 8 arrays exactly. Index
                         ' 0 is never used.
                         _columnIndex2 = 1
-                        For _columnIndex = _startIndex To _bootstrapRuns
+                        For _columnIndex = _startIndex To _blockEnd
                             _columnIndex2 = _columnIndex2 + 2
                             If _layoutVariant = 1 Then
                                 _rowValues(_columnIndex2) = ValueFormatter.FormatValue(.ResidS(_columnIndex), _formatStrings(7))
@@ -86,7 +86,7 @@ Namespace Reporting
                         _labelValues(2) = _analysisData.TimeLabel
 
                         _columnIndex2 = 1
-                        For _columnIndex = _startIndex To _bootstrapRuns
+                        For _columnIndex = _startIndex To _blockEnd
                             _columnIndex2 = _columnIndex2 + 2
                             _formattedValues(_columnIndex2) = StringTable.GetString(568667)
                             ' Labels longer than 10 characters are replaced by a fixed text plus
@@ -125,15 +125,15 @@ Namespace Reporting
                 Return
             End If
 
-            _legendPosition = 3
+            _blockSize = 3
             _headerType.FirstSectionTitle = 1
             ' Covariates are reported three per table. For example, NumActiveXs = 7 gives the
             ' groups 1-3, 4-6 and 7-7, and the last group is clipped to the covariate count.
-            For _plotHeight = 1 To _model.NumActiveXs Step _legendPosition
-                _startIndex = _plotHeight
-                _bootstrapRuns = _startIndex + _legendPosition - 1
-                If _bootstrapRuns > _model.NumActiveXs Then
-                    _bootstrapRuns = _model.NumActiveXs
+            For _blockStart = 1 To _model.NumActiveXs Step _blockSize
+                _startIndex = _blockStart
+                _blockEnd = _startIndex + _blockSize - 1
+                If _blockEnd > _model.NumActiveXs Then
+                    _blockEnd = _model.NumActiveXs
                 End If
                 WriteResidualReport()
             Next

@@ -68,10 +68,10 @@ Partial Friend NotInheritable Class ReportBuilder19
 				_analysisData.MaxTerms = _analysisData.DataSet.NumTerms
 			End If
 
-			_dataLength = 100
+			_logCapacity = 100
 
 			_sectionCount = 0
-			ReDim _poissonDetails(_dataLength)
+			ReDim _poissonDetails(_logCapacity)
 			ReDim _poissonSummaries(_analysisData.MaxTerms + 1)
 
 			_fullModel = DirectCast(_model.Clone(), Cox.CoxModelType)
@@ -83,26 +83,26 @@ Partial Friend NotInheritable Class ReportBuilder19
 			For _covariateCount = 1 To _analysisData.MaxTerms
 				_groupCount = 0
 
-				LogLinearModelHelpers.CollectDfVariables(_analysisData.DataSet, _fullModel.XDNum, _analysisData.InModel, _labelOffset)
-				_markerSize = 0
+				LogLinearModelHelpers.CollectDfVariables(_analysisData.DataSet, _fullModel.XDNum, _analysisData.InModel, _includedXCount)
+				_candidateDfCount = 0
 				For _termIndex = 1 To _analysisData.DataSet.NumTerms
 					If (LogLinearModelHelpers.IsTermReadyToAdd(_termIndex, _analysisData.ModelHierarchy, _analysisData.DataSet, _analysisData.InModel) = 1) Then
-						_catVarIndex = _labelOffset
+						_catVarIndex = _includedXCount
 						' Clear the slots the previous candidate wrote after the in-model
 						' variables, so none of its indices stay behind.
-						If (_markerSize > 0) Then
-							For _selectedIndex = 1 To _markerSize
+						If (_candidateDfCount > 0) Then
+							For _dfIndex = 1 To _candidateDfCount
 								_catVarIndex = _catVarIndex + 1
 								_fullModel.XDNum(_catVarIndex) = 0
 							Next
 						End If
 						' load up vars
 
-						_catVarIndex = _labelOffset
-						_markerSize = _analysisData.DataSet.Terms(_termIndex).NumDF
-						For _selectedIndex = 1 To _markerSize
+						_catVarIndex = _includedXCount
+						_candidateDfCount = _analysisData.DataSet.Terms(_termIndex).NumDF
+						For _dfIndex = 1 To _candidateDfCount
 							_catVarIndex = _catVarIndex + 1
-							_fullModel.XDNum(_catVarIndex) = _analysisData.DataSet.Terms(_termIndex).df(_selectedIndex)
+							_fullModel.XDNum(_catVarIndex) = _analysisData.DataSet.Terms(_termIndex).df(_dfIndex)
 						Next
 						_fullModel.NumActiveXs = _catVarIndex
 						CoxRegressionMethods.FitModel(_analysisData, _fullModel, _regData, _notesPanel)
@@ -145,9 +145,9 @@ Partial Friend NotInheritable Class ReportBuilder19
 
 				_sectionCount = _sectionCount + 1
 				' The step log starts with 100 entries and grows by 50 when full.
-				If (_sectionCount > _dataLength) Then
-					_dataLength = _dataLength + 50
-					ReDim Preserve _poissonDetails(_dataLength)
+				If (_sectionCount > _logCapacity) Then
+					_logCapacity = _logCapacity + 50
+					ReDim Preserve _poissonDetails(_logCapacity)
 				End If
 				_poissonDetails(_sectionCount).Action = 1
 				' add
@@ -162,18 +162,18 @@ Partial Friend NotInheritable Class ReportBuilder19
 				' now do single parameter deletion
 				If (_fullModel.NumActiveXs > 1 And _analysisData.SearchMethod = 2) Then
 					Do
-						_exportHeight = 0
-						For _xAxisTicks = 1 To _analysisData.DataSet.NumTerms
-							If (LogLinearModelHelpers.IsTermSplittable(_xAxisTicks, _analysisData.ModelHierarchy, _analysisData.DataSet, _analysisData.InModel) = 1) Then
-								_exportDpi = 0
+						_swapMade = 0
+						For _removedTerm = 1 To _analysisData.DataSet.NumTerms
+							If (LogLinearModelHelpers.IsTermSplittable(_removedTerm, _analysisData.ModelHierarchy, _analysisData.DataSet, _analysisData.InModel) = 1) Then
+								_replacementTerm = 0
 								' Take this term out and try each other ready term in its place.
 								' The first one that improves the fit is kept.
-								_analysisData.InModel(_xAxisTicks) = 0
-								For _poissonDesignIndex = 1 To _analysisData.DataSet.NumTerms
-									If (LogLinearModelHelpers.IsTermReadyToAdd(_poissonDesignIndex, _analysisData.ModelHierarchy, _analysisData.DataSet, _analysisData.InModel) = 1) And _poissonDesignIndex <> _xAxisTicks Then
-										_analysisData.InModel(_poissonDesignIndex) = 1
-										LogLinearModelHelpers.CollectDfVariables(_analysisData.DataSet, _fullModel.XDNum, _analysisData.InModel, _labelOffset)
-										_fullModel.NumActiveXs = _labelOffset
+								_analysisData.InModel(_removedTerm) = 0
+								For _addedTerm = 1 To _analysisData.DataSet.NumTerms
+									If (LogLinearModelHelpers.IsTermReadyToAdd(_addedTerm, _analysisData.ModelHierarchy, _analysisData.DataSet, _analysisData.InModel) = 1) And _addedTerm <> _removedTerm Then
+										_analysisData.InModel(_addedTerm) = 1
+										LogLinearModelHelpers.CollectDfVariables(_analysisData.DataSet, _fullModel.XDNum, _analysisData.InModel, _includedXCount)
+										_fullModel.NumActiveXs = _includedXCount
 										CoxRegressionMethods.FitModel(_analysisData, _fullModel, _regData, _notesPanel)
 
 										' A swap is kept only if it beats the best log-likelihood
@@ -182,28 +182,28 @@ Partial Friend NotInheritable Class ReportBuilder19
 										If (_meanResponse < _fullModel.LogLike) Then
 											_reducedModel = DirectCast(_fullModel.Clone(), Cox.CoxModelType)
 											_meanResponse = _fullModel.LogLike
-											_exportDpi = _poissonDesignIndex
-											_exportHeight = 1
+											_replacementTerm = _addedTerm
+											_swapMade = 1
 											_poissonSummaries(_covariateCount).LogLike = _fullModel.LogLike
 											_poissonSummaries(_covariateCount).NumTerms = _covariateCount
 											_poissonSummaries(_covariateCount).NumXs = _fullModel.NumActiveXs
 											_sectionCount = _sectionCount + 1
-											If (_sectionCount > _dataLength) Then
-												_dataLength = _dataLength + 50
-												ReDim Preserve _poissonDetails(_dataLength)
+											If (_sectionCount > _logCapacity) Then
+												_logCapacity = _logCapacity + 50
+												ReDim Preserve _poissonDetails(_logCapacity)
 											End If
 											' Keep if improve
 											_poissonDetails(_sectionCount).Action = 2
 
 											' these are in and out
-											_poissonDetails(_sectionCount).Varin = _poissonDesignIndex
-											_poissonDetails(_sectionCount).VarOut = _xAxisTicks
+											_poissonDetails(_sectionCount).Varin = _addedTerm
+											_poissonDetails(_sectionCount).VarOut = _removedTerm
 											_poissonDetails(_sectionCount).LogLike = _fullModel.LogLike
 											_poissonDetails(_sectionCount).MX = _fullModel.NumActiveXs
 											_poissonDetails(_sectionCount).NumTerms = _covariateCount
 											Exit For
 										Else
-											_analysisData.InModel(_poissonDesignIndex) = 0
+											_analysisData.InModel(_addedTerm) = 0
 											_fullModel = DirectCast(_reducedModel.Clone(), Cox.CoxModelType)
 
 										End If
@@ -212,11 +212,11 @@ Partial Friend NotInheritable Class ReportBuilder19
 								Next
 
 								' No swap improved the fit, so the term goes back in.
-								If (_exportDpi = 0) Then _analysisData.InModel(_xAxisTicks) = 1
+								If (_replacementTerm = 0) Then _analysisData.InModel(_removedTerm) = 1
 							End If
 
 						Next
-					Loop Until (_exportHeight <> 1)
+					Loop Until (_swapMade <> 1)
 				End If
 				_fullModel.LLBest = _meanResponse
 

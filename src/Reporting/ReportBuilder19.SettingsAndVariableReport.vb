@@ -83,11 +83,11 @@ Partial Friend NotInheritable Class ReportBuilder19
         ReportPrinter.WriteCells(StringTable.GetString(958593), 0, _headerType)
         ReportPrinter.WriteSectionBreaks(_headerType)
 
-        ' _pageCount is the record index into _regData, running from 1 to RecordCount.
-        For _pageCount = 1 To _analysisData.RecordCount
+        ' _recordIndex is the record index into _regData, running from 1 to RecordCount.
+        For _recordIndex = 1 To _analysisData.RecordCount
             ' Every 50th record lets the UI update the progress bar.
-            If _pageCount Mod 50 = 0 Then ProgressReporter.DoEvents() 'progress bar
-            With _regData(_pageCount)
+            If _recordIndex Mod 50 = 0 Then ProgressReporter.DoEvents() 'progress bar
+            With _regData(_recordIndex)
                 _currentRow = .Row
                 ' Records with Row ≤ 0 write nothing.
                 If _currentRow > 0 Then

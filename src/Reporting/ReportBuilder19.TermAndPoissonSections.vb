@@ -56,14 +56,14 @@ Namespace Reporting
                         ' Cox-Snell style pseudo R-squared over n = events + censored. For
                         ' example, null -100, term -90 and n = 50 give 1 - exp(-0.4) = 0.330. The
                         ' guard keeps the exponent negative, so the value stays between 0 and 1.
-                        _currentWeight = 1.0 - Math.Exp(2.0 / (_analysisData.NumEvents + _analysisData.NumCensored) * (_analysisData.NullLogLike - _analysisData.Fit.Terms(_termIndex).LogLike))
+                        _rSquared = 1.0 - Math.Exp(2.0 / (_analysisData.NumEvents + _analysisData.NumCensored) * (_analysisData.NullLogLike - _analysisData.Fit.Terms(_termIndex).LogLike))
                     Else
-                        _currentWeight = 0.0
+                        _rSquared = 0.0
                     End If
-                    _rowValues(4) = ValueFormatter.FormatValue(_currentWeight, _formatStrings(13))
+                    _rowValues(4) = ValueFormatter.FormatValue(_rSquared, _formatStrings(13))
                     ' Column 5 is the full-model R-squared minus this term's value. The full row
                     ' shows 0 here, and the null row shows the full value.
-                    _rowValues(5) = ValueFormatter.FormatValue(_analysisData.FullRSquared - _currentWeight, _formatStrings(13))
+                    _rowValues(5) = ValueFormatter.FormatValue(_analysisData.FullRSquared - _rSquared, _formatStrings(13))
                 End If
 
                 ' A name longer than MaxNameLength gets a line of its own. The numbers then follow
@@ -129,11 +129,11 @@ Namespace Reporting
                 ' Same pseudo R-squared as the term table, with 0 whenever the step does not
                 ' improve on the null log-likelihood.
                 If _analysisData.NullLogLike < _poissonDetails(_rowIndex2).LogLike Then
-                    _currentWeight = 1.0 - Math.Exp(2.0 / (_analysisData.NumEvents + _analysisData.NumCensored) * (_analysisData.NullLogLike - _poissonDetails(_rowIndex2).LogLike))
+                    _rSquared = 1.0 - Math.Exp(2.0 / (_analysisData.NumEvents + _analysisData.NumCensored) * (_analysisData.NullLogLike - _poissonDetails(_rowIndex2).LogLike))
                 Else
-                    _currentWeight = 0.0
+                    _rSquared = 0.0
                 End If
-                _rowValues(6) = ValueFormatter.FormatValue(_currentWeight, _formatStrings(13))
+                _rowValues(6) = ValueFormatter.FormatValue(_rSquared, _formatStrings(13))
                 ' Varin and VarOut index into Fit.Terms, and 0 means no term.
                 If _poissonDetails(_rowIndex2).Varin > 0 Then
                     _rowValues(7) = _analysisData.Fit.Terms(_poissonDetails(_rowIndex2).Varin).NameCase

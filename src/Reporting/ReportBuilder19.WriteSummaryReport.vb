@@ -57,16 +57,16 @@ Partial Friend NotInheritable Class ReportBuilder19
             ' With a zero standard error, columns 6 to 8 stay Nothing and print empty, which
             ' avoids dividing by zero.
             If _standardError > 0.0# Then
-                _confidenceLevel = _model.B(_rowIndex2) / _standardError
-                _logLikelihood = _confidenceLevel * _confidenceLevel
+                _zValue = _model.B(_rowIndex2) / _standardError
+                _waldChiSquare = _zValue * _zValue
                 ' The pseudo R² is z²/(N - k + z²). For example, z = 2, N = 100 and k = 3 give
                 ' 4/101, about 0.040.
-                _currentWeight = _logLikelihood / (_effectiveCount - _model.NumActiveXs + _logLikelihood)
-                _pValue = 1 - NormalDistribution.ChiSquareCdf(_confidenceLevel * _confidenceLevel, 1.0#)
+                _rSquared = _waldChiSquare / (_effectiveCount - _model.NumActiveXs + _waldChiSquare)
+                _pValue = 1 - NormalDistribution.ChiSquareCdf(_zValue * _zValue, 1.0#)
 
-                _rowValues(6) = ValueFormatter.FormatValue(_confidenceLevel, _formatStrings(3))
+                _rowValues(6) = ValueFormatter.FormatValue(_zValue, _formatStrings(3))
                 _rowValues(7) = ValueFormatter.FormatValue(_pValue, _formatStrings(5))
-                _rowValues(8) = ValueFormatter.FormatValue(_currentWeight, _formatStrings(13))
+                _rowValues(8) = ValueFormatter.FormatValue(_rSquared, _formatStrings(13))
             End If
             ' A label longer than MaxLabelLength gets a line of its own, and the values follow on
             ' the next row with an empty first cell.

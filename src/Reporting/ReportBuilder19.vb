@@ -7,7 +7,7 @@ Partial Friend NotInheritable Class ReportBuilder19
 	''' </summary>
 	Dim _alphaLevel As Double
 	Dim _lowerLog As Double
-	Dim _effectSize As Double
+	Dim _upperLog As Double
 	''' <summary>
 	''' Numeric fields start at 0. A count read before it is assigned is zero, so with / it gives
 	''' Infinity or NaN, and with \ it throws DivideByZeroException.
@@ -26,7 +26,7 @@ Partial Friend NotInheritable Class ReportBuilder19
 	''' </summary>
 	Dim _survivalTimes() As Double
 	Dim _censorWeights() As Double
-	Dim _logLikelihood As Double
+	Dim _waldChiSquare As Double
 	''' <summary>
 	''' Strings start as Nothing. The &amp; operator treats Nothing as empty, but calling a member
 	''' such as Length on it throws.
@@ -40,11 +40,11 @@ Partial Friend NotInheritable Class ReportBuilder19
 	Dim _seedValue As Integer
 	Dim _replicateCount As Integer
 	Dim _dfValue As Double
-	Dim _selectedIndex As Integer
+	Dim _dfIndex As Integer
 	Dim _displayOrder As Integer
 	Dim _expValue As Double
 	Dim _lowerRatio As Double
-	Dim _stepSize As Double
+	Dim _upperRatio As Double
 	Dim _notesPanel As FENBEFEN.PanelFrm
 	Dim _interactionFactors() As Factors.FactorType
 	Dim _startIndex As Integer
@@ -55,30 +55,30 @@ Partial Friend NotInheritable Class ReportBuilder19
 	Dim _rowIndex2 As Integer
 	Dim _cellHeight As Integer
 	Dim _isCensored As Integer
-	Dim _marginTop As Integer
-	Dim _legendPosition As Integer
+	Dim _parseStatus As Integer
+	Dim _blockSize As Integer
 	Dim _scatterInput As ReportTypes.ScatPlotInType
 	Dim _secondaryScatterInput As ReportTypes.ScatPlotInType
-	Dim _xAxisTicks As Integer
+	Dim _removedTerm As Integer
 	Dim _sectionCount As Integer
-	Dim _plotWidth As Integer
-	Dim _plotHeight As Integer
+	Dim _factorVarIndex As Integer
+	Dim _blockStart As Integer
 	Dim _catVarIndex As Integer
 	Dim _factorIndex As Integer
-	Dim _labelOffset As Integer
-	Dim _markerSize As Integer
+	Dim _includedXCount As Integer
+	Dim _candidateDfCount As Integer
 	Dim _currentRow As Integer
 	Dim _rowIndex As Integer
-	Dim _pageCount As Integer
+	Dim _recordIndex As Integer
 	Dim _logCap As Double
-	Dim _maxX As Double
+	Dim _previousRSquared As Double
 	Dim _linesOnPage As Integer
 	Dim _meanResponse As Double
-	Dim _bootstrapRuns As Integer
-	Dim _dataOffset As Integer
-	Dim _dataLength As Integer
+	Dim _blockEnd As Integer
+	Dim _maxVarNo As Integer
+	Dim _logCapacity As Integer
 	Dim _recordCount2 As Integer
-	Dim _outputFileName As String
+	Dim _modelEquation As String
 	Dim _decimalPlaces As Integer
 	Dim _model As Cox.CoxModelType
 	Dim _fullModel As Cox.CoxModelType
@@ -86,21 +86,21 @@ Partial Friend NotInheritable Class ReportBuilder19
 	Dim _recordCount As Integer
 	Dim _covariateCount As Integer
 	Dim _baseOffset As Integer
-	Dim _tiesCount As Integer
+	Dim _formatCount As Integer
 	Dim _smoothingWindow As Integer
-	Dim _nodeLimit As Integer
-	Dim _colorIndex As Integer
+	Dim _pictureCount As Integer
+	Dim _dataRowCount As Integer
 	Dim _dashStyle As Integer
 	Dim _chartItems() As ReportTypes.CellRecord
 	Dim _regData() As Cox.CoxRegDataType
 	Dim _formattedValues() As Object
 	Dim _labelValues() As Object
-	Dim _poissonDesignIndex As Integer
+	Dim _addedTerm As Integer
 	Dim _poissonDetails() As PoissonModels.PoisSSDetType
 	Dim _poissonRunCount As Integer
 	Dim _pValue2 As Double
 	Dim _poissonSummaries() As PoissonModels.PoisSSSumType
-	Dim _currentWeight As Double
+	Dim _rSquared As Double
 	Dim _exposureTimes() As Double
 	Dim _exposureCount As Integer
 	Dim _headerLabels() As String
@@ -118,13 +118,13 @@ Partial Friend NotInheritable Class ReportBuilder19
 	Dim _chartCaption As String
 	Dim _exportFormat As Integer
 	Dim _exportWidth As Integer
-	Dim _exportHeight As Integer
-	Dim _exportDpi As Integer
-	Dim _axisOffset As Double
+	Dim _swapMade As Integer
+	Dim _replacementTerm As Integer
+	Dim _startTime As Double
 	Dim _reportOptions As ReportTypes.AxisSettingsType
 	Dim _termIndex As Integer
 	Dim _footerText As String
-	Dim _printCopies As Integer
+	Dim _nameOption As Integer
 	Dim _outcomeFactors() As Factors.FactorType
 	Dim _columnIndex As Integer
 	Dim _argValues() As DataTypes.ValueType
@@ -139,25 +139,25 @@ Partial Friend NotInheritable Class ReportBuilder19
 	Dim _weightFactors() As Factors.FactorType
 	Dim _extraCells() As Object
 	Dim _analystName As String
-	Dim _confidenceLevel As Double
-	Dim _marginOfError As Double
-	Dim _tableRows As Integer
+	Dim _zValue As Double
+	Dim _ratioTestPValue As Double
+	Dim _procedureId As Integer
 	Dim _tableColumns As Integer
-	Dim _kappaValue As Double
-	Dim _betaValue As Double
-	Dim _deltaValue As Double
+	Dim _hypothesizedRatio As Double
+	Dim _upperRatioBound As Double
+	Dim _lowerRatioBound As Double
 	''' <summary>
 	''' An enum field starts at underlying value 0, which holds even if no member of the enum has
 	''' that value.
 	''' </summary>
 	Dim _alternativeHypothesis As FENBEFEN.Enums._AlternativeHypo
 	Dim _hypothesisLabel As String
-	Dim _sigmaValue As Double
-	Dim _thetaValue As Double
-	Dim _lambdaValue As Double
-	Dim _gammaValue As Double
-	Dim _omegaValue As Double
-	Dim _rhoValue As Double
+	Dim _twoSidedAlpha As Double
+	Dim _criticalZ As Double
+	Dim _lowerZ As Double
+	Dim _lowerPValue As Double
+	Dim _upperZ As Double
+	Dim _upperPValue As Double
 #End Region
 End Class
 End Namespace
