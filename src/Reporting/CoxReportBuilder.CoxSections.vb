@@ -10,7 +10,7 @@ Namespace Reporting
 			_lineCount = 0
 			ReportPrinter.AddSectionEntry(6, 6, _sectionCount, _sections)
 
-			_previousValue = 0
+			_previousRSquared = 0
 
 			_document.FirstSectionTitle = 1
 
@@ -38,7 +38,7 @@ Namespace Reporting
 				' Row 0 is the null model, with zero terms and the null log likelihood.
 				If _currentIndex = 0 Then
 					_cellValues(3) = ValueFormatter.FormatValue(_analysis.LogLike0, _labels(6))
-					_adjustedValue = 0
+					_rSquared = 0
 					_cellValues(2) = _currentIndex
 				Else
 					_cellValues(2) = _stepwiseSummaries(_currentIndex).NumXs
@@ -50,16 +50,16 @@ Namespace Reporting
 						' (LogLike0 - LogLike)). For example, with 100 deaths and censored rows, a
 						' null log likelihood of -60 and a model log likelihood of -50, it is 1 -
 						' exp(-0.2), about 0.181.
-						_adjustedValue = 1 - Exp((2 / (_analysis.NumDeaths + _analysis.NumCensored)) * (_analysis.LogLike0 - _stepwiseSummaries(_currentIndex).LogLike))
+						_rSquared = 1 - Exp((2 / (_analysis.NumDeaths + _analysis.NumCensored)) * (_analysis.LogLike0 - _stepwiseSummaries(_currentIndex).LogLike))
 					Else
-						_adjustedValue = 0
+						_rSquared = 0
 					End If
 				End If
-				_cellValues(4) = ValueFormatter.FormatValue(_adjustedValue, _labels(13))
-				' The gain is measured against the previous row. Resetting _previousValue to 0
+				_cellValues(4) = ValueFormatter.FormatValue(_rSquared, _labels(13))
+				' The gain is measured against the previous row. Resetting _previousRSquared to 0
 				' before the loop makes row 0's gain 0.
-				_cellValues(5) = ValueFormatter.FormatValue(_adjustedValue - _previousValue, _labels(13))
-				_previousValue = _adjustedValue
+				_cellValues(5) = ValueFormatter.FormatValue(_rSquared - _previousRSquared, _labels(13))
+				_previousRSquared = _rSquared
 
 				ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(2), _numberFormat, _cellValues(3), _numberFormat, _cellValues(4), _numberFormat, _cellValues(5), _numberFormat, _document)
 

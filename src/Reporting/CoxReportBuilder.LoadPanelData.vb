@@ -164,7 +164,7 @@ Namespace Reporting
             If _analysis.Power < 1 Then _analysis.Power = 10
             If _analysis.Power > 1000 Then _analysis.Power = 1000
 
-            _highlightIndex = _chartSeries(14).pDataValue(0)
+            _nameOption = _chartSeries(14).pDataValue(0)
 
             ReDim _tertiaryFactors(1)
 
@@ -222,7 +222,7 @@ Namespace Reporting
             _analysis.C1Value1 = _catIndex
             _analysis.C1VarNo1 = _primaryFactors(1).Var.VarNo
 
-            _analysis.B1 = ColumnWriter.FormatFactor(_primaryFactors(1), _highlightIndex, 0)
+            _analysis.B1 = ColumnWriter.FormatFactor(_primaryFactors(1), _nameOption, 0)
 
             CellWriter.ReadVariables(_chartSeries(2).pDataValue(0), 0, 0, _columnIndex2, _primaryFactors)
             ' Cells 2, 4 and 11 are optional. When one is empty, its Value and VarNo fields are 0,
@@ -234,7 +234,7 @@ Namespace Reporting
                 _analysis.W1Value = _catIndex
                 _analysis.W1VarNo = _primaryFactors(1).Var.VarNo
 
-                _analysis.W1 = ColumnWriter.FormatFactor(_primaryFactors(1), _highlightIndex, 0)
+                _analysis.W1 = ColumnWriter.FormatFactor(_primaryFactors(1), _nameOption, 0)
             Else
                 _analysis.W1Value = 0
                 _analysis.W1VarNo = 0
@@ -248,7 +248,7 @@ Namespace Reporting
                 _analysis.P1Value = _catIndex
                 _analysis.P1VarNo = _primaryFactors(1).Var.VarNo
 
-                _analysis.P1 = ColumnWriter.FormatFactor(_primaryFactors(1), _highlightIndex, 0)
+                _analysis.P1 = ColumnWriter.FormatFactor(_primaryFactors(1), _nameOption, 0)
                 CellWriter.InitializeFactor(_analysis.Report.Vars(_catIndex))
 
                 _analysis.P1Label = Trim(_chartSeries(5).pDataValue(0))
@@ -267,7 +267,7 @@ Namespace Reporting
                 _analysis.C2Value1 = _catIndex
                 _analysis.C2VarNo1 = _primaryFactors(1).Var.VarNo
 
-                _analysis.B2 = ColumnWriter.FormatFactor(_primaryFactors(1), _highlightIndex, 0)
+                _analysis.B2 = ColumnWriter.FormatFactor(_primaryFactors(1), _nameOption, 0)
             Else
                 _analysis.C2Value1 = 0
                 _analysis.C2VarNo1 = 0
@@ -284,7 +284,7 @@ Namespace Reporting
             _maxVarNo = 0
 
             For _currentIndex = 1 To _analysis.LastVarUsed
-                _analysis.Report.VLab(_currentIndex) = ColumnWriter.FormatFactor(_analysis.Report.Vars(_currentIndex), _highlightIndex, 0)
+                _analysis.Report.VLab(_currentIndex) = ColumnWriter.FormatFactor(_analysis.Report.Vars(_currentIndex), _nameOption, 0)
                 _valueEntries(_currentIndex) = _analysis.Report.Vars(_currentIndex).Var.Clone
                 ' After this loop _maxVarNo holds the largest VarNo among the used variables.
                 If _maxVarNo < _analysis.Report.Vars(_currentIndex).Var.VarNo Then
@@ -428,7 +428,7 @@ Namespace Reporting
 
             ' The count is reset here, before the row and plot writers below. WritePictureSection runs
             ' only if the count is above zero after them.
-            _resultCount = 0
+            _pictureCount = 0
             If _chartSeries(32).pDataValue(0) <> 0 Then
                 WriteCovariateRows(1, 68, 69, 14)
             End If
@@ -456,9 +456,9 @@ Namespace Reporting
                 BuildPlot(0, 7, 64, 65, 14)
             End If
 
-            If _resultCount > 0 Then
+            If _pictureCount > 0 Then
                 _document.FirstSectionTitle = 1
-                ReportPrinter.WritePictureSection(_resultCount, _termNames(13), 13, 13, 3, _labelNames, _sectionCount, _termNames, _rulers, _sections, _document)
+                ReportPrinter.WritePictureSection(_pictureCount, _termNames(13), 13, 13, 3, _labelNames, _sectionCount, _termNames, _rulers, _sections, _document)
             End If
 
             ReportPrinter.ReserveSectionSlots(_axisPrecision, _sectionCount, _sections, _termNames)

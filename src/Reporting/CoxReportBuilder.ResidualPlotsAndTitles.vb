@@ -162,7 +162,7 @@ Partial Friend NotInheritable Class CoxReportBuilder
         If _rowIndex > 0 Then
             PlotType.NumRows = _rowIndex
             PlotType.OutMsg = StringTable.GetString(935682)
-            PlotWriter2.WritePlot(PlotType, PlotPts, _resultCount, _labelNames,
+            PlotWriter2.WritePlot(PlotType, PlotPts, _pictureCount, _labelNames,
                 _chartSeries(GrpNum).Labels(0), _panel)
         End If
     End Sub

@@ -59,14 +59,14 @@ Partial Friend NotInheritable Class CoxReportBuilder
                 ' term's log-likelihood is above the null model's, with n = NumDeaths +
                 ' NumCensored; e.g. n = 100, null -200, term -195 gives 1 - exp(0.02 * -5) = 0.0952.
                 If (_analysis.LogLike0 < _analysis.DataSet.Terms(_termIndex).LogLike) Then
-                    _adjustedValue = 1 - Math.Exp(2 / (_analysis.NumDeaths + _analysis.NumCensored) * (_analysis.LogLike0 - _analysis.DataSet.Terms(_termIndex).LogLike))
+                    _rSquared = 1 - Math.Exp(2 / (_analysis.NumDeaths + _analysis.NumCensored) * (_analysis.LogLike0 - _analysis.DataSet.Terms(_termIndex).LogLike))
                 Else
-                    _adjustedValue = 0
+                    _rSquared = 0
                 End If
 
-				_cellValues(4) = ValueFormatter.FormatValue(_adjustedValue, _labels(13))
+				_cellValues(4) = ValueFormatter.FormatValue(_rSquared, _labels(13))
 				' Column 5 is RSquared minus the share kept without the term: the share the term adds.
-				_cellValues(5) = ValueFormatter.FormatValue((_analysis.RSquared - _adjustedValue), _labels(13))
+				_cellValues(5) = ValueFormatter.FormatValue((_analysis.RSquared - _rSquared), _labels(13))
 			End If
 
 			' A name longer than MaxNameLength gets its own line, and the numbers follow on the
@@ -127,12 +127,12 @@ Partial Friend NotInheritable Class CoxReportBuilder
             _cellValues(5) = ValueFormatter.FormatValue(_stepwiseDetails(_currentIndex).LogLike, _labels(6))
 
             If (_analysis.LogLike < _stepwiseDetails(_currentIndex).LogLike) Then
-                _adjustedValue = 1 - Math.Exp(2 / (_analysis.NumDeaths + _analysis.NumCensored) * (_analysis.LogLike - _stepwiseDetails(_currentIndex).LogLike))
+                _rSquared = 1 - Math.Exp(2 / (_analysis.NumDeaths + _analysis.NumCensored) * (_analysis.LogLike - _stepwiseDetails(_currentIndex).LogLike))
             Else
-                _adjustedValue = 0
+                _rSquared = 0
             End If
 
-			_cellValues(6) = ValueFormatter.FormatValue(_adjustedValue, _labels(13))
+			_cellValues(6) = ValueFormatter.FormatValue(_rSquared, _labels(13))
 			
             ' A Varin of 0 means no term entered on this step, so the cell is left empty.
             If _stepwiseDetails(_currentIndex).Varin > 0 Then

@@ -71,13 +71,13 @@ Partial Friend NotInheritable Class CoxReportBuilder
 
                 ' Partial R² is chi² / (adjustment - predictors + chi²); for example, chi² 4,
                 ' adjustment 100 and 4 predictors give 4 / 100 = 0.04.
-                _adjustedValue = _chiSquare2 / (_adjustment - _model.NumActiveXs + _chiSquare2)
+                _rSquared = _chiSquare2 / (_adjustment - _model.NumActiveXs + _chiSquare2)
 
                 _waldPValue = 1 - NormalDistribution.ChiSquareCdf(_zValue * _zValue, 1)
                 _cellValues(6) = ValueFormatter.FormatValue(_zValue, _labels(3))
 
                 _cellValues(7) = ValueFormatter.FormatValue(_waldPValue, _labels(5))
-                _cellValues(8) = ValueFormatter.FormatValue(_adjustedValue, _labels(13))
+                _cellValues(8) = ValueFormatter.FormatValue(_rSquared, _labels(13))
 
             End If
             ' A label wider than a column goes on its own line, and the numbers follow on a row

@@ -76,7 +76,7 @@ Namespace Reporting
 		Private _rowIndex As Integer
 		Private _labelIndex As Integer
 		Private _logThreshold As Double
-		Private _previousValue As Double
+		Private _previousRSquared As Double
 		Private _lineCount As Integer
 		Private _logLikelihood As Double
 		Private _lastIndex As Integer
@@ -93,7 +93,7 @@ Namespace Reporting
 		Private _foldCount As Integer
 		Private _labelCount As Integer
 		Private _maximumCount As Integer
-		Private _resultCount As Integer
+		Private _pictureCount As Integer
 		Private _dataRowCount As Integer
 		Private _columnIndex2 As Integer
 		Private _chartSeries() As ReportTypes.CellRecord
@@ -105,7 +105,7 @@ Namespace Reporting
 		Private _sampleCountTotal As Integer
 		Private _pValue As Double
 		Private _stepwiseSummaries() As PoissonModels.PoisSSSumType
-		Private _adjustedValue As Double
+		Private _rSquared As Double
 		Private _expectedCounts() As Double
 
 		Private _previousRow1 As Integer
@@ -135,7 +135,7 @@ Namespace Reporting
 		Private _layoutSettings As ReportTypes.AxisSettingsType
 		Private _termIndex As Integer
 		Private _caption As String
-		Private _highlightIndex As Integer
+		Private _nameOption As Integer
 		Private _tertiaryFactors() As Factors.FactorType 'Factor Types
 		Private _columnIndex As Integer
 
